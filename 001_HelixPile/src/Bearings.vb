@@ -1,0 +1,3 @@
+Public Class Bearings
+
+End Class

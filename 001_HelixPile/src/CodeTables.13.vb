@@ -1,0 +1,384 @@
+Imports System.Math
+
+Partial Module CodeTables
+    Partial Public Class PileModel
+        Public Const IndexNone As Integer = 0
+        Public Const ColumnTwo As Integer = 2
+        Public Const IndexQuaternary As Integer = 0
+        Public Const ColumnFour As Integer = 4
+        Public Const ColumnFive As Integer = 5
+
+        '-------------------------------------
+        'PUBLIC SUB DEFINITIONS
+        '-------------------------------------
+        Public Sub GenerateSummaryTableAllStagesNHUltimate(ByRef CompiledData(,) As String, ByRef ProjectID As SummaryTableBuilder.DesignSection, ByRef LoadingStage As Integer) 'helical 
+            'Columns labels
+            Dim i As Integer
+            Dim cl As Integer
+            Dim MaxDimArray As Integer
+            Dim j As Integer
+            Dim k As Integer
+
+            cl = IsActive.GetUpperBound(0)
+
+            ReDim CompiledData(3 + MaxDimArray, cl + 3)
+
+            CompiledData(0, 0) = "Stage name"
+            CompiledData(0, 1) = "Type"
+            CompiledData(0, 2) = "Loads"
+
+            j = 1
+
+            CompiledData(j, 0) = "Hel. anchored"
+            CompiledData(j, 1) = "-"
+            CompiledData(j, 2) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from pullout geometry)"
+
+            j = 2
+
+            CompiledData(j, 0) = "Hel. anchored"
+            CompiledData(j, 1) = "-"
+            CompiledData(j, 2) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from pullout settlement)"
+
+            j = 3
+
+            CompiledData(j, 0) = "Hel. anchored"
+            CompiledData(j, 1) = "F.S."
+            CompiledData(j, 2) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from allowable stress)"
+
+            Dim MaxCap As Boolean
+
+            If MaxCap = True Then
+                j = 4
+
+                CompiledData(j, 0) = "Hel. anchored"
+                CompiledData(j, 1) = "-"
+                CompiledData(j, 2) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from pullout geometry)"
+
+                j = 5
+
+                CompiledData(j, 0) = "e(Pgeo/Pstr|F.S.)"
+                CompiledData(j, 1) = "-"
+                CompiledData(j, 2) = "n=" & CountryLookup.GeneralInfo().DesignExponent & " (Depth of intersection of capacity curves)"
+
+                j = 6
+
+                CompiledData(j, 0) = "Hel. anchored"
+                CompiledData(j, 1) = "-"
+                CompiledData(j, 2) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from pullout settlement)"
+
+
+                j = 7
+
+                CompiledData(j, 0) = "e(Psett/Pstr|F.S.)"
+                CompiledData(j, 1) = "-"
+                CompiledData(j, 2) = "n=" & CountryLookup.GeneralInfo().DesignExponent & " (Depth of intersection of capacity curves)"
+
+            End If
+
+            'load values
+            For i = 0 To cl
+                k = i + 3
+                CompiledData(0, k) = ProjectID.Stages(i).Name
+                j = 1
+                CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PultGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                j = 2
+                CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PultSettlement(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                j = 3
+                CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PultSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+
+                If MaxCap = True Then
+                    If ProjectID.Anchors3(LoadingStage).Results.Segments(i).PultGEO > 0 Then
+                        j = 4
+                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+
+                        j = 5
+                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).DepthGeo, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+
+                        j = 6
+                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+
+                        j = 7
+                        CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).DepthSettlement, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                    End If
+                End If
+
+            Next i
+        End Sub
+
+        Public Sub GenerateSummaryTableAllStagesNH(ByRef CompiledData(,) As String, ByRef ProjectID As SummaryTableBuilder.DesignSection, ByRef LoadingStage As Integer) 'helical 
+            'Columns labels
+            Dim i As Integer
+            Dim cl As Integer
+            Dim MaxDimArray As Integer
+            Dim j As Integer
+            Dim r As Integer
+            Dim MaxCap As Boolean
+
+            cl = IsActive.GetUpperBound(0)
+            If Not ProjectID.Anchors3(LoadingStage).Results.Segments Is Nothing Then
+                For i = 0 To ProjectID.Anchors3(LoadingStage).PileData.IsActive.GetUpperBound(0)
+                    If ProjectID.Anchors3(LoadingStage).Results.Segments(i).PallGEO > 0 Then
+                        MaxCap = True
+                        MaxDimArray = 4
+                        Exit For
+                    End If
+                Next i
+            End If
+
+
+            ReDim CompiledData(5 + MaxDimArray, cl + 3)
+
+            CompiledData(0, 0) = "Stage name"
+            CompiledData(0, 1) = "Type"
+            CompiledData(0, 2) = "Loads"
+
+            CompiledData(1, 0) = "Bearing unit"
+            CompiledData(1, 1) = "-"
+            CompiledData(1, 2) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from pullout geometry/bearing capacities, i.e., axial resistance)"
+
+            CompiledData(2, 0) = "Bearing unit"
+            CompiledData(2, 1) = "-"
+            CompiledData(2, 2) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from pullout settlement, i.e., bearing settlement)"
+
+            CompiledData(3, 0) = "Trans. load capacity."
+            CompiledData(3, 1) = "-"
+            CompiledData(3, 2) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from lateral bearing capacities)"
+
+            CompiledData(4, 0) = "Trans. load capacity."
+            CompiledData(4, 1) = "-"
+            CompiledData(4, 2) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from allowable lateral deformation)"
+
+            CompiledData(5, 0) = "Trans. load capacity."
+            CompiledData(5, 1) = "-"
+            CompiledData(5, 2) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (combined)"
+
+
+            If MaxCap = True Then
+                CompiledData(6, 0) = "Anchor segmented"
+                CompiledData(6, 1) = "-"
+                CompiledData(6, 2) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from pullout geometry/bearing capacities, i.e., axial resistance)"
+
+                CompiledData(7, 0) = "Anchor segmented"
+                CompiledData(7, 1) = "e(Pgeo/Pstrength|F.S.)"
+                CompiledData(7, 2) = "n=" & CountryLookup.GeneralInfo().DesignExponent & " (Depth of intersection of capacity curves)"
+
+                CompiledData(8, 0) = "Anchor segmented"
+                CompiledData(8, 1) = "-"
+                CompiledData(8, 2) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from pullout settlement, i.e., bearing settlement)"
+
+                CompiledData(9, 0) = "Anchor segmented"
+                CompiledData(9, 1) = "e(Psett/Pstrength|F.S.)"
+                CompiledData(9, 2) = "n=" & CountryLookup.GeneralInfo().DesignExponent & " (Depth of intersection of capacity curves)"
+
+            End If
+
+            'load values
+            For i = 0 To cl
+                r = i + 3
+                CompiledData(0, r) = ProjectID.Stages(i).Name
+
+                'geotechnical  failure
+                j = 1
+                CompiledData(j, r) = Math.Round(Math.Max(ProjectID.Anchors3(LoadingStage).MyLoads.MaxLoads(i), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                j = 2
+                CompiledData(j, r) = Math.Round(Math.Abs(Math.Min(ProjectID.Anchors3(LoadingStage).MyLoads.MinLoads(i), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                j = 3
+                CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallGEO(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+
+                j = 4
+                CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallDeformation(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                j = 5
+                CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                If MaxCap = True Then
+                    If ProjectID.Anchors3(LoadingStage).Results.Segments(i).PultGEO > 0 Then
+                        j = 6
+                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).PultGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+
+                        j = 7
+                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).DepthGeo, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+
+                        j = 8
+                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+
+                        j = 9
+                        CompiledData(j, r) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(i).DepthSettlement, CountryLookup.Project3D.GeneralInfo.RatioDigits)
+                    End If
+                End If
+
+            Next i
+        End Sub
+
+        Public Sub GenerateSummaryCriticalStage(ByRef CompiledData(,) As String, ByRef ProjectID As SummaryTableBuilder.DesignSection, ByRef LoadingStage As Integer) 'helical 
+            'Columns labels
+            Dim j As Integer
+            Dim cl As Integer
+
+            cl = 0
+
+            ReDim CompiledData(8, cl + 3)
+
+            CompiledData(0, 0) = "Hel. anch. name"
+            CompiledData(0, 1) = "Type"
+            CompiledData(0, 2) = "Loads"
+
+            j = 1
+
+            CompiledData(j, 0) = "Hel. anch. segment"
+            CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from geotechnical failure)"
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.MaxLoadIndex
+
+            j = 2
+
+            CompiledData(j, 0) = "Hel. anch. segment"
+            CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from structural failure)"
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.MaxLateralIndex
+
+            j = 3
+
+            CompiledData(j, 0) = "Hel. anch. segment"
+            CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from pullout settlement)"
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.MaxLoadIndex
+
+            j = 4
+
+            CompiledData(j, 0) = "Trans. load capacity"
+            CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from allowable deformation)"
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.MaxLateralIndex
+
+            j = 5
+
+            CompiledData(j, 0) = "Trans. load capacity"
+            CompiledData(j, 1) = "n=" & CountryLookup.GeneralInfo().SafetyFactor & " (from lateral bearing capacities)"
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalStageIndex
+
+            j = j + 1
+
+            CompiledData(j, 0) = "Check Structural capacity"
+            CompiledData(j, 1) = "F.S"
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalStageIndex
+
+            j = j + 1
+
+            CompiledData(j, 0) = "Check Structural capacity"
+            CompiledData(j, 1) = "Deg"
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.CriticalStageIndex
+
+            j = j + 1
+
+            CompiledData(j, 0) = "Check Structural capacity"
+            CompiledData(j, 1) = "in"
+            CompiledData(j, 2) = "Case " & ProjectID.Anchors3(LoadingStage).Results.StructuralStageIndex
+
+
+            Dim i As Integer = ProjectID.Anchors3(LoadingStage).Results.CriticalStageIndex
+            Dim MaxL As Integer = ProjectID.Anchors3(LoadingStage).Results.MaxLoadIndex
+            Dim MaxLt As Integer = ProjectID.Anchors3(LoadingStage).Results.MaxLateralIndex
+
+            Dim k As Integer = 3
+
+            CompiledData(0, k) = ProjectID.Stages(i).Name
+            j = 1
+            CompiledData(j, k) = Math.Round(Math.Max(ProjectID.Anchors3(LoadingStage).MyLoads.MaxLoads(MaxL), 0), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+            j = 2
+            CompiledData(j, k) = Math.Round(Math.Abs(Math.Min(ProjectID.Anchors3(LoadingStage).MyLoads.MinLoads(MaxLt), 0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+            j = 3
+            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallGEO(MaxL), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+
+            If (Not ProjectID.Anchors3(LoadingStage).Results.Segments Is Nothing And ProjectID.Stages(MaxL).Settings.DefineCapFromSettlement) AndAlso (ProjectID.Anchors3(LoadingStage).Results.Segments(MaxL).PallGEO > 0 And ProjectID.Anchors3(LoadingStage).Results.Segments(MaxL).PallGEO < ProjectID.Anchors3(LoadingStage).Results.PallGEO(MaxL)) Then
+                CompiledData(3, 0) = "Hel. anch. settlement"
+                CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Segments(MaxL).PallGEO, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+            End If
+
+            j = 4
+            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallDeformation(MaxLt), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+
+            j = 5
+            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.PallSTR(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+
+            j = j + 1
+            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.StressCheckMax, 3)
+
+            j = j + 1
+            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.Rotation, 3)
+
+            j = j + 1
+            CompiledData(j, k) = Math.Round(ProjectID.Anchors3(LoadingStage).Results.NeckDisplacement, 3)
+
+        End Sub
+
+        Public Sub GenerateSummaryCorrosionLosses(ByRef CompiledData(,) As String, ByRef ProjectID As SummaryTableBuilder.DesignSection, ByRef LoadingStageCorrosion As PileResultCopier.PileAnalysis) 'helical 
+            'Columns labels
+            Dim i As Integer
+            Dim cl As Integer
+            Dim j As Integer
+            Dim k As Integer
+
+            cl = IsActive.GetUpperBound(0)
+
+            ReDim CompiledData(5, cl + 2)
+
+            j = 0
+            CompiledData(j, 0) = "Stage name"
+            CompiledData(j, 1) = "Actions"
+
+
+            CompiledData(1, 0) = "Design life reached"
+            CompiledData(1, 1) = "t [max]"
+
+            j = 2
+
+            CompiledData(j, 0) = "Design life reached"
+            CompiledData(j, 1) = "cum.Corr."
+            If CountryLookup.GeneralInfo().UnitSystem = 1 Then
+                CompiledData(j, 1) = CompiledData(j, 1) & " [in]"
+            Else
+                CompiledData(j, 1) = CompiledData(j, 1) & " [mm]"
+            End If
+
+            j = 3
+
+            CompiledData(j, 0) = "Design life reached"
+            CompiledData(j, 1) = $"cum.Corr.[*t{CountryLookup.GeneralInfo().DesignExponent + 1})]"
+
+            j = 4
+
+            CompiledData(j, 0) = "Estimated capacity loss"
+            CompiledData(j, 1) = "Pstr/Pstr,cor."
+
+            j = 5
+
+            CompiledData(j, 0) = "Estimated capacity loss"
+            CompiledData(j, 1) = "Necking?"
+
+            'load values
+            For i = 0 To cl
+                k = i + 2
+                CompiledData(0, k) = ProjectID.Stages(i).Name
+
+                If ProjectID.Stages(i).Settings.ExamineDesignLife And IsActive(i) Then
+                    'write design life
+                    CompiledData(1, k) = ProjectID.Stages(i).Settings.TimeDesign
+                    CompiledData(2, k) = Math.Round(LoadingStageCorrosion.CumulativeLoss(i), 2) 'Cum head of steel loss
+                    CompiledData(3, k) = Math.Round(LoadingStageCorrosion.CumulativeLossFactored(i), 2) 'Cum head of steel loss
+                    CompiledData(4, k) = Math.Round(Min(20000 * LoadingStageCorrosion.CumulativeLossFactored(i) / CountryLookup.HelicalAnchors(Index).PipeThickness, 20000), 2) 'estimate the loss in ultimate strength
+
+                    'check if necking can be doable
+                    If LoadingStageCorrosion.CumulativeLossFactored(i) > Sqrt(Pi ^ 2 * 60 * CountryLookup.HelicalAnchors(Index).Helices(0).HelixThickness) Then
+                        'define one string to significy the necking of the rod
+                        CompiledData(5, k) = "X"
+                    Else
+                        CompiledData(5, k) = "NO"
+                    End If
+
+                Else
+                    CompiledData(1, k) = "NO"
+                    CompiledData(2, k) = "NO"
+                    CompiledData(3, k) = "NO"
+                    CompiledData(4, k) = "NO"
+                    CompiledData(5, k) = "NO"
+
+                End If
+            Next i
+        End Sub
+    End Class
+End Module

@@ -1,0 +1,4 @@
+Public Class ConcreteOctHollow
+    Sub New()
+    End Sub
+End Class

@@ -1,0 +1,5 @@
+Public Class ConnectionCableToBeam
+    Public Sub New()
+
+    End Sub
+End Class

@@ -1,0 +1,2 @@
+Public Class ConnnectionCableToShell
+End Class

@@ -1,0 +1,3 @@
+Class CorrelationSettingsForm
+
+End Class

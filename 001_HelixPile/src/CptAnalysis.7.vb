@@ -1,0 +1,62 @@
+Partial Module CptAnalysis
+
+
+    Partial Public Class SoilLayer2
+
+
+        Public Sub WriteToXML(ByRef x As Xml.XmlWriter, ByRef ID As String)
+            x.WriteStartElement(TextDecoder.Decode("", 62546))
+            x.WriteAttributeString(TextDecoder.Decode("", 63672), ID)
+            x.WriteElementString(TextDecoder.Decode("", 57870), StartDepth)
+            x.WriteElementString(TextDecoder.Decode("", 59798), EndDepth)
+            x.WriteElementString(TextDecoder.Decode("", 57407), MeanQt)
+            x.WriteElementString(TextDecoder.Decode("", 59673), StdDevQt)
+            x.WriteElementString(TextDecoder.Decode("", 57545), MeanFriction)
+            x.WriteElementString(TextDecoder.Decode("", 58468), StdDevFriction)
+            x.WriteElementString(TextDecoder.Decode("", 59357), MeanIc)
+            x.WriteElementString(TextDecoder.Decode("", 61256), SBTn)
+            x.WriteElementString(TextDecoder.Decode("", 57430), SBTnDescription)
+            x.WriteElementString(TextDecoder.Decode("", 59304), MeanKsbt)
+            x.WriteElementString(TextDecoder.Decode("", 60716), StdDevKsbt)
+            x.WriteElementString(TextDecoder.Decode("", 59615), MeanN60)
+            x.WriteElementString(TextDecoder.Decode("", 58852), StdDevN60)
+            x.WriteElementString(TextDecoder.Decode("", 59146), MeanEs)
+            x.WriteElementString(TextDecoder.Decode("", 63597), StdDevEs)
+            x.WriteElementString(TextDecoder.Decode("", 62271), MeanDr)
+            x.WriteElementString(TextDecoder.Decode("", 63375), StdDevDr)
+            x.WriteElementString(TextDecoder.Decode("", 58589), MeanPhi)
+            x.WriteElementString(TextDecoder.Decode("", 58543), StdDevPhi)
+            x.WriteElementString(TextDecoder.Decode("", 58146), MeanM)
+            x.WriteElementString(TextDecoder.Decode("", 60006), StdDevM)
+            x.WriteElementString(TextDecoder.Decode("", 59727), MeanG0)
+            x.WriteElementString(TextDecoder.Decode("", 58210), StdDevG0)
+            x.WriteElementString(TextDecoder.Decode("", 60789), MeanSu)
+            x.WriteElementString(TextDecoder.Decode("", 62773), StdDevSu)
+            x.WriteElementString(TextDecoder.Decode("", 59646), MeanSuRatio)
+            x.WriteElementString(TextDecoder.Decode("", 60190), StdDevSuRatio)
+            x.WriteElementString(TextDecoder.Decode("", 62944), MeanOCR)
+            x.WriteElementString(TextDecoder.Decode("", 60560), StdDevOCR)
+            x.WriteElementString(TextDecoder.Decode("", 59679), MeanGamma)
+            x.WriteElementString(TextDecoder.Decode("", 61707), StdDevGamma)
+            x.WriteElementString(TextDecoder.Decode("", 60854), Ko)
+            x.WriteElementString(TextDecoder.Decode("", 57687), SVt)
+            x.WriteElementString(TextDecoder.Decode("", 57772), Ustatic)
+            x.WriteElementString(TextDecoder.Decode("", 59269), SVeffect)
+            x.WriteElementString(TextDecoder.Decode("", 58686), Correlations.ConeResistance)
+            x.WriteElementString(TextDecoder.Decode("", 61082), Correlations.SleeveFriction)
+            x.WriteElementString(TextDecoder.Decode("", 61673), Correlations.Qt)
+            x.WriteElementString(TextDecoder.Decode("", 62790), Correlations.PoreWaterPressure)
+            x.WriteElementString(TextDecoder.Decode("", 59278), Correlations.FrictionRatio)
+            x.WriteElementString(TextDecoder.Decode("", 59593), Correlations.NormalizedQt)
+            x.WriteElementString(TextDecoder.Decode("", 60090), Correlations.SampleDepth)
+            x.WriteElementString(TextDecoder.Decode("", 63518), Correlations.TotalStress)
+            x.WriteElementString(TextDecoder.Decode("", 58434), Correlations.EffectiveStress)
+            x.WriteElementString(TextDecoder.Decode("", 60645), Correlations.FrictionRatioPercent)
+            x.WriteElementString(TextDecoder.Decode("", 58093), Correlations.SoilSensitivity)
+            x.WriteElementString(TextDecoder.Decode("", 60567), Correlations.SoilBehaviorIndex)
+            x.WriteEndElement()
+        End Sub
+
+
+    End Class
+End Module

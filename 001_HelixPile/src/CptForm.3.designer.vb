@@ -1,0 +1,4 @@
+Partial Class CptForm
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,4 @@
+Partial Friend Class FootingDesignForm
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,2 @@
+Public Class FEfoundationSolid3D
+End Class

@@ -1,0 +1,26 @@
+Imports DeepEx
+Imports OpenTK
+Public Class FEspring3DOFelastic3D
+    Public eleid As Integer
+    Public nodei As FEnode3D, nodej As FEnode3D
+    Public Kx As Double
+    Public Ky As Double
+    Public Kz As Double
+    Public Sub New(ByRef eleid As Integer, ByRef nodei As FEnode3D, ByRef nodej As FEnode3D, ByRef Kx As Double, ByRef Ky As Double, ByRef Kz As Double)
+        Me.eleid = eleid
+        Me.nodei = nodei
+        Me.nodej = nodej
+        Me.Kx = Kx
+        Me.Ky = Ky
+        Me.Kz = Kz
+
+    End Sub
+
+    Public Sub record(ByRef outputfile As IO.StreamWriter)
+        With outputfile
+            .WriteLine("elongated " & nodei.id & "," & nodej.id & "," & Kx & "," & Ky & "," & Kz)
+        End With
+    End Sub
+
+
+End Class

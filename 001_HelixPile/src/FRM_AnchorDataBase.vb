@@ -1,0 +1,357 @@
+Imports System.IO
+Public Class FRM_AnchorDataBase
+
+    Public Di As Double
+    Public Dout As Double
+    Public Anet As Double
+    Public Tult As Double
+    Public Tyield As Double
+    Public MyName As String
+    Public Fult As Double
+    Public Fy As Double
+    Public PassValues As Boolean
+    Dim SAllFiles() As IO.FileInfo
+    Public Sub New(ByRef xDoc As Xml.XmlDocument, ByRef node As Xml.XmlElement)
+
+        InitializeComponent()
+
+        InitFormLocale()
+        AddControlFormToXml(Me, xDoc, node)
+
+    End Sub
+    Public Sub New()
+
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+        InitFormLocale()
+        UpdateManList()
+        UpdateUnits()
+        FileList.SelectedIndex = 0
+
+        Me.ShowDialog()
+
+    End Sub
+    Private Sub UpdateManList()
+        Dim ManDir As String
+        ManDir = ProjectFolder & "Manufacturers"
+        Dim dirInfo As New IO.DirectoryInfo(ManDir)
+        Dim aryFi() As IO.FileInfo = dirInfo.GetFiles("*.man")
+        Dim T As String
+        SAllFiles = aryFi
+        For I = 0 To aryFi.Length - 1
+            T = aryFi(I).Name
+            T = T.Substring(0, T.Length - 4)
+            FileList.Items.Add(T)
+        Next
+    End Sub
+
+    Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
+        Me.Hide()
+    End Sub
+
+    Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
+        Dim CR As Integer
+        CR = DataGrid.CurrentRow.Index
+        If CR >= 0 Then
+
+            PassValues = True
+            MyName = CStr(DataGrid.Item(0, CR).Value)
+            Dout = CDbl(DataGrid.Item(1, CR).Value)
+            Di = CDbl(DataGrid.Item(2, CR).Value)
+            Anet = CDbl(DataGrid.Item(3, CR).Value)
+            Tult = CDbl(DataGrid.Item(4, CR).Value)
+            Tyield = CDbl(DataGrid.Item(5, CR).Value)
+            Fult = CDbl(DataGrid.Item(6, CR).Value)
+            Fy = CDbl(DataGrid.Item(7, CR).Value)
+
+            If ModelInfo.GeneralInfo.UnitSystem >= 2 Then
+                Dim U As UnitConversion
+                U = DetermineUnitConvertor(MaterialTable(1), MaterialTable(ModelInfo.GeneralInfo.UnitSystem - 1))
+                Di *= CM1 * U.Dx
+                Dout *= CM1 * U.Dx
+                Anet *= CM1 * U.Dx * U.Dx * CM1
+                Tult *= U.PoissonRatio
+                Tyield *= U.PoissonRatio
+                Fult *= U.DensityFactor
+                Fy *= U.DensityFactor
+                Di = Math.Round(Di, ModelInfo.Project3D.GeneralInfo.L1)
+                Dout = Math.Round(Dout, ModelInfo.Project3D.GeneralInfo.L1)
+                Anet = Math.Round(Anet, ModelInfo.Project3D.GeneralInfo.L2)
+                Tult = Math.Round(Tult, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+                Tyield = Math.Round(Tyield, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+                Fult = Math.Round(Fult, 2)
+                Fy = Math.Round(Fy, 2)
+
+            End If
+
+            ResetALLDesignSections(ModelInfo.DesignSections)
+
+            Me.Hide()
+
+        End If
+    End Sub
+
+    Private Sub LST_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileList.SelectedIndexChanged
+        Try
+            Dim I As Integer
+            I = FileList.SelectedIndex
+            If I >= 0 Then
+                Dim S As String
+                S = SAllFiles(I).FullName
+                PopulateFromDatabase(S)
+            End If
+
+        Catch ex As Exception
+
+        End Try
+
+
+    End Sub
+
+    Public Sub UpdateUnits()
+        If ModelInfo.GeneralInfo.UnitSystem >= 2 Then
+            DataGrid.Columns(1).HeaderText = DataGrid.Columns(1).HeaderText & " (cm)"
+            DataGrid.Columns(2).HeaderText = DataGrid.Columns(2).HeaderText & " (cm)"
+            DataGrid.Columns(3).HeaderText = DataGrid.Columns(3).HeaderText & " (cm2)"
+            DataGrid.Columns(4).HeaderText = DataGrid.Columns(4).HeaderText & " (t/m)"
+            DataGrid.Columns(5).HeaderText = DataGrid.Columns(5).HeaderText & " (t/m)"
+            DataGrid.Columns(6).HeaderText = DataGrid.Columns(6).HeaderText & " (t/cm2)"
+            DataGrid.Columns(7).HeaderText = DataGrid.Columns(7).HeaderText & " (t/cm2)"
+        Else
+            DataGrid.Columns(1).HeaderText = DataGrid.Columns(1).HeaderText & " (in)"
+            DataGrid.Columns(2).HeaderText = DataGrid.Columns(2).HeaderText & " (in)"
+            DataGrid.Columns(3).HeaderText = DataGrid.Columns(3).HeaderText & " (in2)"
+            DataGrid.Columns(4).HeaderText = DataGrid.Columns(4).HeaderText & " (kips/ft)"
+            DataGrid.Columns(5).HeaderText = DataGrid.Columns(5).HeaderText & " (kips/ft)"
+            DataGrid.Columns(6).HeaderText = DataGrid.Columns(6).HeaderText & " (ksi)"
+            DataGrid.Columns(7).HeaderText = DataGrid.Columns(7).HeaderText & " (ksi)"
+        End If
+
+    End Sub
+    Sub PopulateFromDatabase(ByRef S1 As String)
+
+        Dim f As Integer = 33
+        Dim Filestr As String
+        Dim N As Integer
+        Try
+            FileClose(f)
+            FileOpen(f, S1, OpenMode.Input)
+            ReadFileLineAndResetN(Filestr, f, N)
+
+            Dim T As String
+            T = GetTextToCharNew(Filestr, N, ControlChars.Tab)
+            T = GetTextToCharNew(Filestr, N, "/"c)
+            ManufacturerTextBox.Text = T
+            ReadFileLineAndResetN(Filestr, f, N)
+            T = GetTextToCharNew(Filestr, N, ControlChars.Tab)
+            T = GetTextToCharNew(Filestr, N, "/"c)
+            WebTextBox.Text = T
+
+            ReadFileLineAndResetN(Filestr, f, N)
+            T = GetTextToCharNew(Filestr, N, ControlChars.Tab)
+            T = GetTextToCharNew(Filestr, N, "/"c)
+            TelephoneTextBox.Text = T
+
+            ReadFileLineAndResetN(Filestr, f, N)
+            T = GetTextToCharNew(Filestr, N, ControlChars.Tab)
+            T = GetTextToCharNew(Filestr, N, "/"c)
+            CountryTextBox.Text = T
+
+            ReadFileLineAndResetN(Filestr, f, N)
+            Dim FT As Double
+            Dim FA As Double
+            Dim FI As Double
+
+            Dim Sec() As String
+            Dim UC As UnitConversion
+            DataGrid.Rows.Clear()
+            UC = DetermineUnitConvertor(MaterialTable(1), MaterialTable(0))
+            FT = CM1 * UC.Dx
+            FA = UC.PoissonRatio
+            FI = UC.DensityFactor
+
+            ReDim Sec(7)
+            Do Until EOF(f)
+                ReadFileLineAndResetN(Filestr, f, N)
+                N = 0
+                Sec(0) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(1) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(2) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(3) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(4) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(5) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(6) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(7) = GetTextToCharNew(Filestr, N, "/"c)
+
+                Dim D As Double
+
+                If ModelInfo.GeneralInfo.UnitSystem = 1 Then
+                    D = CDbl(Sec(1))
+                    D *= FT
+                    D = Math.Round(D, 2)
+                    Sec(1) = CStr(D)
+
+                    D = CDbl(Sec(2))
+                    D *= FT
+                    D = Math.Round(D, 2)
+                    Sec(2) = CStr(D)
+
+                    D = CDbl(Sec(3))
+                    D *= FT * FT
+                    D = Math.Round(D, 2)
+                    Sec(3) = CStr(D)
+
+                    D = CDbl(Sec(4))
+                    D *= FA
+                    D = Math.Round(D, 2)
+                    Sec(4) = CStr(D)
+
+                    D = CDbl(Sec(5))
+                    D *= FA
+                    D = Math.Round(D, 2)
+                    Sec(5) = CStr(D)
+                    D = CDbl(Sec(6))
+                    D *= FI
+                    D = Math.Round(D, 2)
+                    Sec(6) = CStr(D)
+                    D = CDbl(Sec(7))
+                    D *= FI
+                    D = Math.Round(D, 2)
+                    Sec(7) = CStr(D)
+                End If
+                If Sec(0) <> "" Then
+                    DataGrid.Rows.Add(Sec)
+                End If
+            Loop
+        Catch ex As Exception
+
+        End Try
+
+        FileClose(f)
+
+
+    End Sub
+
+    Public Sub PassToTieback(ByRef TB As Object)
+        PassToTB(TB)
+    End Sub
+
+    Private Sub PassToTB(ByRef TB As Tieback)
+
+        Dim I3 As Integer
+        I3 = 0
+        If ModelInfo.GeneralInfo.UnitSystem = 6 Then I3 = 3
+        With TB
+            .Nstrands = 9
+            .Dstrand = Dout
+            .Dinternal = Di
+            .Type = 0
+            .Afree = Anet
+            .Dfix = Math.Round(CInch * .Dstrand, ModelInfo.Project3D.GeneralInfo.L1)
+            .Ixx = Math.Round(PipeI(.Dstrand, (.Dstrand - .Dinternal) / CPipeT, ModelInfo.Project3D.GeneralInfo.L4 + I3), 6 + I3)
+            .Sxx = Math.Round(PipeSxx(.Dstrand, (.Dstrand - .Dinternal) / CPipeT, ModelInfo.Project3D.GeneralInfo.L3 + I3), 6 + I3)
+            .Zxx = Math.Round(PipeZ(.Dstrand, (.Dstrand - .Dinternal) / CPipeT, ModelInfo.Project3D.GeneralInfo.L3 + I3), 6 + I3)
+            .Name = MyName
+            .Telephone = TelephoneTextBox.Text
+            Dim FySel As Double
+            Dim S As String
+            S = "Select Ultimate strength ? (else yield strength)" & vbCrLf & vbCr & "Technical data:" & vbCrLf
+            S = S & "Ultimate Strength:  " & Math.Round(Tult, 2) & ModelInfo.GeneralInfo.TF & "/m" & vbCrLf
+            S = S & "Yield Strength:  " & Math.Round(Tyield, 2) & ModelInfo.GeneralInfo.TF & "/m" & vbCrLf
+
+            If MsgBox(S, vbYesNo, "Select Failure Mode!") = vbYes Then
+
+                .Fmax = Tult
+                .Fall = Math.Round(ModelInfo.Project3D.SLF(0).AllSTR * .Fmax, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+                FySel = Fult
+            Else
+                .Fmax = Tyield
+                .Fall = Math.Round(ModelInfo.Project3D.SLF(0).AllSTR * .Fmax, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+                FySel = Fy
+            End If
+            .ManCountry = CountryTextBox.Text
+            .Manufacturer = ManufacturerTextBox.Text
+            .ManWeb = WebTextBox.Text
+
+            Dim UB As Integer
+            Dim I As Integer
+            For I = 0 To ModelInfo.Project3D.RebarSteel.GetUpperBound(0)
+                If Math.Round(ModelInfo.Project3D.RebarSteel(I).Stresses(0), 2) = Math.Round(FySel, 2) Then
+                    .RebarMatIndex = I
+                    .Efree = ModelInfo.Project3D.RebarSteel(I).ElasticModulus
+                    Exit Sub
+                End If
+            Next I
+
+            UB = ModelInfo.Project3D.RebarSteel.GetUpperBound(0)
+            UB += 1
+            ReDim Preserve ModelInfo.Project3D.RebarSteel(UB)
+            ResetMat(ModelInfo.RebarSteel(UB))
+
+            ModelInfo.Project3D.RebarSteel(UB).Name = MyName & " Input"
+            ModelInfo.Project3D.RebarSteel(UB).BaseStrength = Math.Round(FySel, 2)
+            ModelInfo.Project3D.RebarSteel(UB).Stresses(0) = Math.Round(FySel, 2)
+            ModelInfo.Project3D.RebarSteel(UB).ElasticModulus = ModelInfo.Project3D.RebarSteel(0).ElasticModulus
+            .Efree = ModelInfo.Project3D.RebarSteel(UB).ElasticModulus
+            .RebarMatIndex = UB
+
+
+        End With
+    End Sub
+
+    Public Sub PassToBeam(ByRef TB As Object)
+        PassToBM(TB)
+    End Sub
+
+    Private Sub PassToBM(ByRef BM As SteelBeamSection)
+
+        Dim I3 As Integer
+        I3 = 0
+        If ModelInfo.GeneralInfo.UnitSystem = 6 Then I3 = 3
+        With BM
+            .D = Dout
+            .tP = 0.5 * (.D - Di)
+            .Type = 0
+            .A = Anet
+            .Ixx = Math.Round(PipeI(.D, .tP, ModelInfo.Project3D.GeneralInfo.L4 + I3), 6 + I3)
+            .Sxx = Math.Round(PipeSxx(.D, .tP, ModelInfo.Project3D.GeneralInfo.L3 + I3), 6 + I3)
+            .Zxx = Math.Round(PipeZ(.D, .tP, ModelInfo.Project3D.GeneralInfo.L3 + I3), 6 + I3)
+            .Iyy = .Ixx
+            .Syy = .Sxx
+            .Zyy = .Zxx
+            .tw = .tP
+            .tf = .tP
+            .bf = .D
+            .rX = Math.Sqrt(.Ixx / .A)
+            .rY = .rX
+            .rT = .rX
+            .J = Math.Round(PipeJ(.D, .tP, ModelInfo.Project3D.GeneralInfo.L3 + I3), 6 + I3)
+            .Name = MyName
+            .DES = MyName
+            .Section = MyName
+            .Type = 1
+            Dim FySel As Double
+            Dim S As String
+            S = ""
+            S = S & "" & Math.Round(Tult, 2) & ModelInfo.GeneralInfo.TF & ""
+            S = S & "" & Math.Round(Tyield, 2) & ModelInfo.GeneralInfo.TF & ""
+
+            If MsgBox(S, vbYesNo, "") = vbYes Then
+                .Fmax = Tult
+                .Fall = Math.Round(ModelInfo.Project3D.SLF(0).AllSTR * .Fmax, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+                FySel = Fult
+            Else
+                .Fmax = Tyield
+                .Fall = Math.Round(ModelInfo.Project3D.SLF(0).AllSTR * .Fmax, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+                FySel = Fy
+            End If
+            .Fy = FySel
+            .E = ModelInfo.RebarSteel(1).ElasticModulus
+        End With
+    End Sub
+
+    Private Sub InitFormLocale()
+        FormLocalizer.InitFormLocale(Me)
+    End Sub
+End Class

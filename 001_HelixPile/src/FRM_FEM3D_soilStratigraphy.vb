@@ -1,0 +1,71 @@
+Public Class FRM_FEM3D_soilStratigraphy
+    Public Sub New()
+
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+        StratigraphyTypeBox.SelectedIndex = 0
+        StratigraphyTypeBox.Enabled = True
+        Tabs.ItemSize = New Size(0, 1)
+        Tabs.SizeMode = TabSizeMode.Fixed
+
+        'BORINGS
+        For i As Integer = 1 To Project3D.Borings.Count - 1
+            BoringBox.Items.Add(Project3D.Borings(i).Name)
+        Next
+
+        BoringBox.SelectedIndex = Project3D.ej.BoringIndex - 1
+        StratigraphyTypeBox.SelectedIndex = Project3D.ej.StratigraphyType
+        RestructureTypeBox.SelectedIndex = Project3D.ej.RestructureType
+        ExtrapolationTypeBox.SelectedIndex = Project3D.ej.ExtrapolationType
+
+    End Sub
+
+    Private Sub BTN_ok_Click(sender As Object, e As EventArgs) Handles OkButton.Click
+        If StratigraphyTypeBox.SelectedIndex = 0 Then
+            Project3D.ej.StratigraphyType = 0
+            Project3D.ej.BoringIndex = BoringBox.SelectedIndex + 1
+            Project3D.ej.AdjustBoringToMax()
+            Project3D.update3DFEM(22)
+
+        ElseIf StratigraphyTypeBox.SelectedIndex = 1 Then
+            Project3D.ej.StratigraphyType = 1
+
+            Project3D.ej.GEOmodel = New geologicalModel3D(Project3D, Project3D.Borings, ExtrapolationTypeBox.SelectedIndex, RestructureTypeBox.SelectedIndex)
+            Project3D.ej.RestructureType = RestructureTypeBox.SelectedIndex
+            Project3D.ej.ExtrapolationType = ExtrapolationTypeBox.SelectedIndex
+
+            Project3D.ej.GEOmodel.CreateVolumes()
+            Project3D.update3DFEM(22)
+
+        End If
+
+
+        Me.Close()
+    End Sub
+
+    Private Sub BTN_cancel_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
+        Project3D.ej.AdjustBoringToMax()
+        Me.Close()
+    End Sub
+
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles CheckBoringsButton.Click
+        Dim st As New LayerData(BoringBox.SelectedIndex + 1, 0, True, True)
+        If st.GetVals = True Then
+            Project3D.update3DFEM(22)
+        End If
+        Dim selIndex As Integer = BoringBox.SelectedIndex
+        BoringBox.Items.Clear()
+        For i As Integer = 1 To Project3D.Borings.Count - 1
+            BoringBox.Items.Add(Project3D.Borings(i).Name)
+        Next
+        BoringBox.SelectedIndex = Math.Min(selIndex, Project3D.Borings.Count - 1)
+
+    End Sub
+
+    Private Sub CBX_soilStratType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles StratigraphyTypeBox.SelectedIndexChanged
+        Tabs.SelectedIndex = StratigraphyTypeBox.SelectedIndex
+
+    End Sub
+End Class

@@ -1,0 +1,60 @@
+Partial Class FRM_Helical
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents InchKt10ftMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MetricMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImperialMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SettingsMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HelpMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AboutMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MagnumButton As Elegant.Ui.Button
+    Friend WithEvents RamJackButton As Elegant.Ui.Button
+    Friend WithEvents DataBaseSaveButton As Elegant.Ui.Button
+    Friend WithEvents DataBaseButton As Elegant.Ui.Button
+    Friend WithEvents ActionButton As Elegant.Ui.Button
+    Friend WithEvents MainTabPage As System.Windows.Forms.TabPage
+    Friend WithEvents TitleLabel3 As System.Windows.Forms.Label
+    Friend WithEvents UnitLabel2 As System.Windows.Forms.Label
+    Friend WithEvents NoteLabel2 As System.Windows.Forms.Label
+    Friend WithEvents DescriptionLabel As System.Windows.Forms.Label
+    Friend WithEvents CaptionLabel As System.Windows.Forms.Label
+    Friend WithEvents FcComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents ECTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents MechanicalPanel As System.Windows.Forms.Panel
+    Friend WithEvents SaveAllButton As Elegant.Ui.Button
+    Friend WithEvents MechanicalConnectionCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents ConnectionPanel As System.Windows.Forms.Panel
+    Friend WithEvents ShaftLabel2 As System.Windows.Forms.Label
+    Friend WithEvents ShaftTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents MechanicalLabel As System.Windows.Forms.Label
+    Friend WithEvents PerPanel As System.Windows.Forms.Panel
+    Friend WithEvents PerLabel As System.Windows.Forms.Label
+    Friend WithEvents PerTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents IxxLabel As System.Windows.Forms.Label
+    Friend WithEvents SxyLabel As System.Windows.Forms.Label
+    Friend WithEvents PipeLabel As System.Windows.Forms.Label
+    Friend WithEvents PipeUnitLabel As System.Windows.Forms.Label
+    Friend WithEvents IxxTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SxyCaptionLabel As System.Windows.Forms.Label
+    Friend WithEvents SectionPanel As System.Windows.Forms.Panel
+    Friend WithEvents ChanceButton As Elegant.Ui.Button
+    Friend WithEvents SectionLabel As System.Windows.Forms.Label
+    Friend WithEvents SectionTypeBox As System.Windows.Forms.ComboBox
+    Friend WithEvents SectionTabPage As System.Windows.Forms.TabPage
+    Friend WithEvents ExternalPipeGroup As System.Windows.Forms.GroupBox
+    Friend WithEvents SectionTitleLabel As System.Windows.Forms.Label
+    Friend WithEvents PipeZxxTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents PipeZxxLabel As System.Windows.Forms.Label
+    Friend WithEvents PipeRLabel As System.Windows.Forms.Label
+    Friend WithEvents PipeRTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents PipeIxxLabel As System.Windows.Forms.Label
+    Friend WithEvents PipeSxxLabel As System.Windows.Forms.Label
+    Friend WithEvents PipeIxxTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents PipeIxxUnitLabel As System.Windows.Forms.Label
+    Friend WithEvents PipeSxxUnitLabel As System.Windows.Forms.Label
+    Friend WithEvents PipeSxxTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents PipeSxxNoteLabel As System.Windows.Forms.Label
+
+End Class

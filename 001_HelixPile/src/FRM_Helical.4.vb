@@ -1,0 +1,246 @@
+Imports DeepEx2
+Imports CountryLookup.Project3D
+Imports OpenTK.Graphics
+Imports CBIOS4NET
+Partial Public Class FRM_Helical
+    Inherits System.Windows.Forms.Form
+
+    'Requerido por el Diseñador de Windows Forms
+
+#Region "Basic Properties"
+
+
+    Private Sub TXT_A_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles khg.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim ix As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        _sections(pix).CrossSectionArea = CDbl(sender.Text)
+    End Sub
+
+    Private Sub TXT_A_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles khg.Validating, kly.Validating
+        Try
+            ValidatePositiveNumber(sender)
+        Catch ex As Exception
+            e.Cancel = True
+            ValidationErrors.SetError(CType(sender, Control), ex.Message)
+        End Try
+    End Sub
+
+    Private Sub TXT_Dp_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles khv.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        Dim ol As Double = _sections(pix).PipeDiameter
+        _sections(pix).PipeDiameter = CDbl(sender.Text)
+        Dim tp As Double = _sections(pix).PipeDiameter / 11.0
+        tp = Math.Min(tp, _sections(pix).PipeThickness)
+        _sections(pix).PipeThickness = tp
+        If ol <> _sections(pix).PipeDiameter Then
+            Dim res As MsgBoxResult = MsgBox("WARNING: Parameters Dp and tp (if applicable) will be revised to conform with a specific diameter profile." & vbCrLf & "" & vbCrLf &
+                                             "Do you want to proceed?", MsgBoxStyle.YesNo, "WARNING")
+            If res = MsgBoxResult.Yes Then
+                RecalcAndUpdateBasicProperties(_sections(pix), True)
+            End If
+        End If
+    End Sub
+    Private Sub TXT_PER_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kly.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        Dim ol As Double = _sections(pix).PerimeterUser
+        _sections(pix).PerimeterUser = CDbl(sender.Text)
+    End Sub
+
+    Private Sub TXT_Dp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles khv.Validating
+        Try
+            ValidatePositiveNumber(sender)
+        Catch ex As Exception
+            e.Cancel = True
+            ValidationErrors.SetError(CType(sender, Control), ex.Message)
+        End Try
+    End Sub
+
+    Private Sub TXT_tp_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles khs.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        Dim ol As Double = _sections(pix).PipeThickness
+        _sections(pix).PipeThickness = CDbl(sender.Text)
+        If ol <> _sections(pix).PipeThickness Then
+            Dim res As MsgBoxResult = MsgBox("WARNING: Th thickness of the hollow section is going to be revised to match the assigned value." & vbCrLf & "" & vbCrLf &
+                                             "Do you want to proceed?", MsgBoxStyle.YesNo, "WARNING")
+            If res = MsgBoxResult.Yes Then
+                RecalcAndUpdateBasicProperties(_sections(pix), False)
+            End If
+        End If
+    End Sub
+    Private Sub TXT_tp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles khs.Validating
+        Try
+            Dim pix As Integer = SectionList.SelectedIndex
+            ValidateNumber(sender, 0.0, BinaryResources.GetDouble(17) * _sections(pix).PipeDiameter, GeneralInfo.d)
+        Catch ex As Exception
+            e.Cancel = True
+            ValidationErrors.SetError(CType(sender, Control), ex.Message)
+        End Try
+    End Sub
+
+    Private Sub TXT_Apipe_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles khg.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        Dim ol As Double = _sections(pix).CrossSectionArea
+        _sections(pix).CrossSectionArea = CDbl(sender.Text)
+        If ol <> _sections(pix).CrossSectionArea Then
+            Dim res As MsgBoxResult = MsgBox("WARNING: Other MOIs must vary with the change for consistency." & vbCrLf & "" & vbCrLf &
+                                             "Do you want to proceed?", MsgBoxStyle.YesNo, "WARNING")
+        End If
+    End Sub
+    Private Sub TXT_Apipe_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles khg.Validating
+        Try
+            Dim pix As Integer = SectionList.SelectedIndex
+            ValidatePositiveNumber(sender)
+        Catch ex As Exception
+            e.Cancel = True
+            ValidationErrors.SetError(CType(sender, Control), ex.Message)
+        End Try
+    End Sub
+
+    Private Sub TXT_Ixx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kia.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        Dim ol As Double = _sections(pix).MomentOfInertia
+        _sections(pix).MomentOfInertia = CDbl(sender.Text)
+        If ol <> _sections(pix).MomentOfInertia Then
+            Dim res As MsgBoxResult = MsgBox("WARNING: The other MOIs will be recalculated to match the specificed value for I32." & vbCrLf & "" & vbCrLf &
+                                             "Do you want to proceed?", MsgBoxStyle.YesNo, "WARNING")
+        End If
+    End Sub
+    Private Sub TXT_Ixx_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles kia.Validating, khi.Validating, khx.Validating,
+                                                                                                               kid.Validating, kig.Validating, kij.Validating, kmd.Validating
+        Try
+            Dim pix As Integer = SectionList.SelectedIndex
+            ValidatePositiveNumber(sender)
+        Catch ex As Exception
+            e.Cancel = True
+            ValidationErrors.SetError(CType(sender, Control), ex.Message)
+        End Try
+    End Sub
+    Private Sub TXT_Sxx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kid.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        _sections(pix).SectionModulusX = CDbl(sender.Text)
+    End Sub
+
+    Private Sub TXT_Sxy_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kmd.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        _sections(pix).ElasticModulusXY = CDbl(sender.Text)
+    End Sub
+    Private Sub TXT_eFREE_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles khi.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        _sections(pix).ElasticModulus = CDbl(sender.Text)
+    End Sub
+
+    Private Sub TXT_eC_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles klo.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        _sections(pix).ConcreteModulus = CDbl(sender.Text)
+    End Sub
+
+    Private Sub TXT_Zxx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kig.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        _sections(pix).PlasticModulusX = CDbl(sender.Text)
+    End Sub
+    Private Sub TXT_J_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kij.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        Dim ol As Double = _sections(pix).TorsionalConstant
+        _sections(pix).TorsionalConstant = CDbl(sender.Text)
+        If ol <> _sections(pix).TorsionalConstant Then
+            Dim res As MsgBoxResult = MsgBox("WARNING: J dimensions will be recalculated." & vbCrLf & "" & vbCrLf &
+                                             "Do you want to proceed?", MsgBoxStyle.YesNo, "WARNING")
+        End If
+    End Sub
+    Private Sub TXT_r_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles khx.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        _sections(pix).RadiusOfGyration = CDbl(sender.Text)
+    End Sub
+
+    Private Sub TXT_Telastic_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kim.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        Dim ol As Double = _sections(pix).YieldTorque
+        _sections(pix).YieldTorque = CDbl(sender.Text)
+    End Sub
+
+    Private Sub TXT_Ty_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles kim.Validating, kip.Validating
+        Try
+            Dim pix As Integer = SectionList.SelectedIndex
+            ValidatePositiveNumber(sender)
+        Catch ex As Exception
+            e.Cancel = True
+            ValidationErrors.SetError(CType(sender, Control), ex.Message)
+        End Try
+    End Sub
+
+    Private Sub TXT_Tplastic_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kip.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        Dim ol As Double = _sections(pix).Tplastic
+        _sections(pix).Tplastic = CDbl(sender.Text)
+    End Sub
+    Private Sub TXT_Qtension_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kiu.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        Dim ol As Double = _sections(pix).ShaftCapacity
+        _sections(pix).ShaftCapacity = CDbl(sender.Text)
+    End Sub
+    Private Sub TXT_Qshaft_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles kiu.Validating, kje.Validating, kki.Validating, klu.Validating
+        Try
+            Dim pix As Integer = SectionList.SelectedIndex
+            ValidatePositiveNumber(sender)
+        Catch ex As Exception
+            e.Cancel = True
+            ValidationErrors.SetError(CType(sender, Control), ex.Message)
+        End Try
+    End Sub
+
+    Private Sub TXT_Qs_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kje.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        _sections(pix).Helices(_pointIndex).Qs = CDbl(sender.Text)
+    End Sub
+
+    Private Sub TXT_Qut_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kki.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        Dim ol As Double = _sections(pix).TipCapacity
+        _sections(pix).TipCapacity = CDbl(sender.Text)
+    End Sub
+
+    Private Sub TXT_QyMechanical_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles klu.Validated
+        ValidationErrors.SetError(CType(sender, Control), "")
+        Dim l As String = sender.Text
+        Dim pix As Integer = SectionList.SelectedIndex
+        _sections(pix).QyMechanical = CDbl(sender.Text)
+    End Sub
+
+#End Region
+
+End Class

@@ -1,0 +1,348 @@
+Partial Public Class FRM_HelicalPileSupport
+    Inherits System.Windows.Forms.Form
+
+    Dim GetValues As Boolean = False
+    Dim SelectedIndex As Integer = 0
+
+    Public Sub New(
+                        ByRef MyCurrentSP As Integer,
+                        ByVal MyStage As Integer,
+                        ByVal nSectionCur1 As Integer,
+                        ByRef ValuesAreChangedB As Boolean
+                        )
+
+        Elegant.Ui.RibbonLicenser.LicenseKey = "YOUR-RIBBON-LICENSE-KEY"
+        InitializeComponent()
+
+        LayerThicknessColumn.HeaderText = LayerThicknessColumn.HeaderText + " (" + GeneralInfo.ProjectName + ")"
+
+
+        Me.IsDirty = True
+        InitFormLocale()
+
+        ColumnCount = MyStage
+        RowCount = nSectionCur1
+        RowCount = GetMyDSparent(DesignSections(), RowCount)
+        Call UpdateMyUnits(DesignSections(RowCount).Geometry)
+
+        UpdateHelicalAnchorList()
+
+        'Bring drilled in capacity list
+        ExtraBox.Items.Clear()
+        For i = 0 To 20
+            ExtraBox.Items.Add(CodeTables.PileModel.GetDrilledInDescription(i))
+        Next
+
+        DesignSections(RowCount).Anchors3(MyCurrentSP).Pile.Copy(HelixStart)
+        DefaultStatus = MyCurrentSP
+        SelectedRow = DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Pile.PileInstallMethod
+        ShaftLength = DesignSections(RowCount).ProjectInfo.Left
+        ShaftDiameter = DesignSections(RowCount).ProjectInfo.Right
+        If ShowWarnings = False Then SectionComboBox.Enabled = False
+        If ShowWarnings And EnableLogging = False Then
+            SectionComboBox.Enabled = False
+            SectionComboBox.SelectedIndex = 1
+            MainTabControl2.TabPages.Remove(FirstTabPage)
+        End If
+
+        HelixEnd = New CodeTables.PileModel
+        If HelixStart.Sections.Count <= 0 Then
+            HelixStart.Sections.Add(New Lsection(HelixStart.Lfree + HelixStart.Lfix, 0))
+        End If
+
+        For i = 1 To HelixStart.Sections.Count
+            Call HelixEnd.Sections.Add(HelixStart.Sections(i - 1).clone)
+        Next
+
+        HelixEnd.BelledDiam = HelixStart.BelledDiam
+        HelixEnd.BelledHeight = HelixStart.BelledHeight
+        HelixEnd.BelledTbase = HelixStart.BelledTbase
+        HelixEnd.UseBelledCaisson = HelixStart.UseBelledCaisson
+
+        If NonHelicalSections.Count = 0 Then
+            NonHelicalSections.Add(New CircularConcreteSection("#2 - 0.049 in"))
+        End If
+
+        Call UpdateSectionLists()
+
+        MainTabControl2.ItemSize = New System.Drawing.Size(0, 1)  'No visible Tabs
+        MainTabControl2.SizeMode = TabSizeMode.Fixed
+
+
+        If HelixStart.IsHelical Then
+            SectionComboBox.SelectedIndex = 0
+            Call InitiateDataGrid()
+        Else
+            Select Case HelixStart.GeneralType
+                Case 0
+                    SectionComboBox.SelectedIndex = 1
+                    Call InitiateDataGrid()
+                Case 2
+                    SectionComboBox.SelectedIndex = 2
+                    Call InitiateDataGridSC(ScGrid)
+            End Select
+        End If
+
+
+        If StageCount = 0 Then
+            PileTypeComboBox.Items(0) = "5 mts."
+            PileTypeComboBox.Items(1) = "2 ft"
+        End If
+        Me.Text = Me.Text + "Fase" + CStr(MyStage)
+
+        PitchValue = DesignSections(nSectionCur1).ProjectInfo.Top
+        ThicknessValue = DesignSections(nSectionCur1).ProjectInfo.Bottom
+        PileTypeCombo.Items.Clear()
+        For i = 2 To LookupStrings.GetUpperBound(0)
+            PileTypeCombo.Items.Add(LookupStrings(i))
+        Next
+        Call UpdateFHWADFLTOpts()
+
+        UpdateSupportForm(HelixStart, MyStage, DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Results)
+        UpdateResults(DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Pile, MyStage, DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Results)
+        SelectedIndex = HelixStart.Index
+
+        If DesignSections.GetUpperBound(0) = 0 Then
+            GroutOptionCheckBox.Visible = False
+        End If
+        Me.ShowDialog()
+
+        ValuesAreChangedB = False
+        If GetValues Then
+            ValuesAreChangedB = True
+            Call GetSupport(DesignSections(RowCount).Anchors3(MyCurrentSP).Pile, MyStage)
+
+
+            If DesignSections(RowCount).Anchors3(MyCurrentSP).IsHelical Then DesignSections(RowCount).UpdateAllPlatePositions(True)
+
+
+            DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.X = DesignSections(RowCount).Anchors3(MyCurrentSP).X
+            DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.Z = DesignSections(RowCount).Anchors3(MyCurrentSP).Z
+            Dim minLground As Double = NumericConstants.GetDouble(85)
+            If GeneralInfo.UnitSystem > 0 Then minLground = NumericConstants.GetDouble(43)
+            If DesignSections(RowCount).ProjectInfo.Bottom >
+                 DesignSections(RowCount).Anchors3(MyCurrentSP).Z - DesignSections(RowCount).Anchors3(MyCurrentSP).Lfix -
+                 DesignSections(RowCount).Anchors3(MyCurrentSP).Lfree - minLground Then
+                DesignSections(RowCount).ProjectInfo.Bottom = DesignSections(RowCount).Anchors3(MyCurrentSP).Z -
+                    DesignSections(RowCount).Anchors3(MyCurrentSP).Lfix -
+                    DesignSections(RowCount).Anchors3(MyCurrentSP).Lfree - minLground
+
+                DesignSections(RowCount).Geometry = DesignSections(RowCount).ProjectInfo
+            End If
+
+            ExamineAllLinks(RowCount, DesignSections())
+
+            Dim MyAnswerizedOK As Boolean
+            If SelectedRow <> DesignSections(RowCount).Anchors3(MyCurrentSP).Pile.PileInstallMethod AndAlso
+                    Not DesignSections(RowCount).NHsettingsAreSuggested Then
+                If MsgBox("The geometry/axial geometry settings have been changed." & vbNewLine &
+                    "Would you like to apply the suggested geometry/axial geometry configuration ?", MsgBoxStyle.YesNo, "New settings") = vbYes Then
+                    DesignSections(RowCount).ApplyAxialGeoSuggestedSettings()
+                    MyAnswerizedOK = True
+                End If
+            End If
+
+            If DesignSections.GetUpperBound(0) > 0 And GroutOptionCheckBox.Checked Then
+                Dim MyF As Integer
+                For i = 0 To DesignSections.GetUpperBound(0)
+                    MyF = MyStage
+                    MyF = Math.Min(MyF, DesignSections(i).Stages.Count - 1)
+                    Call GetSupport(DesignSections(i).Anchors3(MyCurrentSP).Pile, MyF)
+
+                    DesignSections(i).UpdateAllPlatePositions(True)
+                    DesignSections(i).Anchors3(MyCurrentSP).MyLoads.X = DesignSections(i).Anchors3(MyCurrentSP).X
+                    DesignSections(i).Anchors3(MyCurrentSP).MyLoads.Z = DesignSections(i).Anchors3(MyCurrentSP).Z
+
+                    If DesignSections(i).ProjectInfo.Bottom >
+                         DesignSections(i).Anchors3(MyCurrentSP).Z - DesignSections(i).Anchors3(MyCurrentSP).Lfix -
+                         DesignSections(i).Anchors3(MyCurrentSP).Lfree - minLground Then
+                        DesignSections(i).ProjectInfo.Bottom = DesignSections(i).Anchors3(MyCurrentSP).Z -
+                         DesignSections(i).Anchors3(MyCurrentSP).Lfix -
+                         DesignSections(i).Anchors3(MyCurrentSP).Lfree - minLground
+
+                        DesignSections(i).Geometry = DesignSections(i).ProjectInfo
+                    End If
+
+                    If MyAnswerizedOK Then
+                        DesignSections(i).ApplyAxialGeoSuggestedSettings()
+                    End If
+                Next
+            End If
+        End If
+
+    End Sub
+
+    Public Sub New(
+                       ByRef MyCurrentSP As Object,
+                       ByVal MyStage As Integer,
+                       ByRef ValuesAreChangedB As Boolean,
+                       ByRef nSectionCur1 As Integer,
+                       ByRef MyRES As Object
+                                )
+        InitializeComponent()
+
+        SupportResult = MyRES
+
+        LayerThicknessColumn.HeaderText = LayerThicknessColumn.HeaderText + " (" + GeneralInfo.ProjectName + ")"
+
+
+        Me.IsDirty = True
+        InitFormLocale()
+
+        ColumnCount = MyStage
+        RowCount = nSectionCur1
+        RowCount = GetMyDSparent(DesignSections(), RowCount)
+        Call UpdateMyUnits(DesignSections(RowCount).Geometry)
+
+        UpdateHelicalAnchorList()
+        HelixStart = New CodeTables.PileModel
+
+        HelixStart.CopySupport(MyCurrentSP, HelixStart, False, False)
+
+        SelectedRow = HelixStart.PileInstallMethod
+        ShaftLength = DesignSections(RowCount).ProjectInfo.Left
+        ShaftDiameter = DesignSections(RowCount).ProjectInfo.Right
+
+        HelixEnd = New CodeTables.PileModel
+        If HelixStart.Sections.Count <= 0 Then
+            HelixStart.Sections.Add(New Lsection(HelixStart.Lfree + HelixStart.Lfix, 0))
+        End If
+
+        For i = 1 To HelixStart.Sections.Count
+            Call HelixEnd.Sections.Add(HelixStart.Sections(i - 1).clone)
+        Next
+
+        HelixEnd.BelledDiam = HelixStart.BelledDiam
+        HelixEnd.BelledHeight = HelixStart.BelledHeight
+        HelixEnd.BelledTbase = HelixStart.BelledTbase
+        HelixEnd.UseBelledCaisson = HelixStart.UseBelledCaisson
+
+        If NonHelicalSections.Count = 0 Then
+            NonHelicalSections.Add(New CircularConcreteSection("2 - 0.049 in"))
+        End If
+
+        MainTabControl2.ItemSize = New System.Drawing.Size(0, 1)  'No visible Tabs
+        MainTabControl2.SizeMode = TabSizeMode.Fixed
+
+
+        If HelixStart.IsHelical Then
+            SectionComboBox.SelectedIndex = 0
+            Call InitiateDataGrid()
+        Else
+            Select Case HelixStart.GeneralType
+                Case 0
+                    SectionComboBox.SelectedIndex = 1
+                    Call InitiateDataGrid()
+                Case 2
+                    SectionComboBox.SelectedIndex = 2
+                    Call InitiateDataGridSC(ScGrid)
+            End Select
+        End If
+
+
+        If StageCount = 0 Then
+            PileTypeComboBox.Items(0) = "5 mts."
+            PileTypeComboBox.Items(1) = "2 ft"
+        End If
+
+        Me.Text = Me.Text + "Phase" + CStr(MyStage)
+
+        PitchValue = DesignSections(nSectionCur1).ProjectInfo.Top
+        ThicknessValue = DesignSections(nSectionCur1).ProjectInfo.Bottom
+        PileTypeCombo.Items.Clear()
+        For i = 2 To LookupStrings.GetUpperBound(0)
+            PileTypeCombo.Items.Add(LookupStrings(i))
+        Next
+        Call UpdateFHWADFLTOpts()
+
+        UpdateSupportForm(HelixStart, MyStage, MyRES)
+        UpdateResults(HelixStart, MyStage, MyRES)
+        SelectedIndex = HelixStart.Index
+
+        If DesignSections.GetUpperBound(0) = 0 Then
+            GroutOptionCheckBox.Visible = False
+        End If
+        Me.ShowDialog()
+
+        ValuesAreChangedB = False
+        If GetValues Then
+            ValuesAreChangedB = True
+            Call GetSupport(MyCurrentSP, MyStage)
+            Dim minLground As Double = NumericConstants.GetDouble(85)
+            If GeneralInfo.UnitSystem > 0 Then minLground = NumericConstants.GetDouble(43)
+            If DesignSections(RowCount).ProjectInfo.Bottom >
+                 MyCurrentSP.Z - MyCurrentSP.Lfix - MyCurrentSP.Lfree - minLground Then
+                DesignSections(RowCount).ProjectInfo.Bottom = MyCurrentSP.Z - MyCurrentSP.Lfix - MyCurrentSP.Lfree - minLground
+                DesignSections(RowCount).Geometry = DesignSections(RowCount).ProjectInfo
+            End If
+            ExamineAllLinks(RowCount, DesignSections())
+            If SelectedRow <> MyCurrentSP.PileInstallMethod Then
+            End If
+
+        End If
+
+        MyBase.Dispose()
+
+    End Sub
+    Private Sub FRM_HelicalPileSupport_Shown(
+                                            sender As System.Object,
+                                            e As System.EventArgs
+                                                ) Handles MyBase.Shown
+        UpdateCheckboxStatus()
+        UpdateCheckboxStatusStoneC(ScGrid)
+    End Sub
+    Dim IsDirty As Boolean = False
+    Public Sub UpdateCheckboxStatus()
+        IsDirty = False
+        Dim N As Integer = CellGrid.Rows.Count
+        If N = 0 Then
+            IsDirty = True
+            Exit Sub
+        Else
+            If CellGrid.Rows(N - 1).IsNewRow Then N -= 1
+        End If
+        If N = 0 Then
+            IsDirty = True
+            Exit Sub
+        End If 'No rows
+        Dim MyListLinksTypes(N) As Integer
+        For i = 1 To N
+            If CellGrid.Rows(i - 1).IsNewRow Then Continue For
+            If CellGrid(1, i - 1).Value Is Nothing Then
+                If HelixEnd.Sections.Count - 1 > i - 1 Then CellGrid(1, i - 1).Value = LayerTypeColumn.Items.IndexOf(Me.HelixEnd.Sections.Item(i - 1).NonHelicalIndex)
+            End If
+            If (CellGrid(1, i - 1).Value.ToString <> "") Then
+                MyListLinksTypes(i) = LayerTypeColumn.Items.IndexOf(CellGrid(1, i - 1).Value)
+            Else
+                MyListLinksTypes(i) = -1
+            End If
+
+        Next
+        For i = 1 To N
+            If CellGrid.Rows(i - 1).IsNewRow Then Continue For
+            If CellGrid(1, i - 1).Value.ToString = "" Or (i - 1 = 0) Or MyListLinksTypes(i) = -1 Then
+                CellGrid(2, i - 1).Value = False
+                CellGrid(2, i - 1).ReadOnly = True
+            Else
+                If NonHelicalSections(MyListLinksTypes(i)).PileFamily = 2 And _
+                 NonHelicalSections(MyListLinksTypes(i - 1)).PileFamily = 2 Then
+                    If NonHelicalSections(MyListLinksTypes(i)).isEndlessMat = 1 And
+                        NonHelicalSections(MyListLinksTypes(i - 1)).isEndlessMat = 1 Then
+                        CellGrid(2, i - 1).ReadOnly = True
+                    Else
+                        CellGrid(2, i - 1).Value = False
+                        CellGrid(2, i - 1).ReadOnly = True
+                    End If
+
+                ElseIf (NonHelicalSections(MyListLinksTypes(i)).PileFamily = 4 And _
+                         NonHelicalSections(MyListLinksTypes(i - 1)).PileFamily = 4) Then
+                    CellGrid(2, i - 1).ReadOnly = True
+                Else
+                    CellGrid(2, i - 1).Value = False
+                    CellGrid(2, i - 1).ReadOnly = True
+                End If
+            End If
+        Next
+        IsDirty = True
+    End Sub
+End Class

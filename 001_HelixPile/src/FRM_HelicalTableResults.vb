@@ -1,0 +1,157 @@
+Public Class FRM_HelicalTableResults
+
+
+    Private MyN As Integer
+    Private nDES As Integer
+    Sub New(ByVal MynDES As Integer, ByRef iST As Integer)
+        ' This call is required by the designer.
+        Me.InitializeComponent()
+        ' Add any initialization after the InitializeComponent() call.
+
+        Me.MyN = iST
+        Me.MyN = Math.Max(Me.MyN, 0)
+        MynDES = MynDES
+
+        nDES = MynDES
+        For item As Integer = 0 To ModelInfo.DesignSections.GetUpperBound(0)
+            DesignSectionComboBox.Items.Add(item & " . Section " & ModelInfo.DesignSections(item).Name)
+        Next
+        Me.DesignSectionComboBox.SelectedIndex = nDES
+
+
+        Me.ShowDialog()
+
+
+    End Sub
+
+    Private Sub CBX_DS_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DesignSectionComboBox.SelectedIndexChanged
+
+        Me.StageComboBox.Items.Clear()
+        For item As Integer = 0 To ModelInfo.DesignSections(Me.DesignSectionComboBox.SelectedIndex).Stages.Count - 1
+            Me.StageComboBox.Items.Add(ModelInfo.DesignSections(Me.DesignSectionComboBox.SelectedIndex).Stages(item).Name)
+        Next
+
+        Me.StageComboBox.SelectedIndex = 0
+
+        Call UpdateCBXpileCaps(ModelInfo.DesignSections(Me.DesignSectionComboBox.SelectedIndex))
+
+    End Sub
+    Private Sub UpdateCBXpileCaps(ByRef section As DesignSection)
+        Me.PileCapComboBox.Items.Clear()
+        Me.PileComboBox.Items.Clear()
+
+        If section.DeepFNDanalysisMode = 0 Then
+            Me.PileCapPanel.Visible = True
+
+            If Me.ResultTabs.TabPages.Contains(Me.AxialTab) = False Then
+                Me.ResultTabs.TabPages.Add(Me.AxialTab)
+            End If
+        Else
+            Me.PileCapPanel.Visible = False
+            If Me.ResultTabs.TabPages.Contains(Me.AxialTab) = True Then
+                Me.ResultTabs.TabPages.Remove(Me.AxialTab)
+            End If
+            Dim nPC As Integer = 0
+            For Each item In section.Footings
+                nPC += 1
+                Me.PileComboBox.Items.Add(nPC & ". Pile Cap " & item.Name)
+            Next
+            If nPC > 0 Then Me.PileComboBox.SelectedIndex = 0
+
+        End If
+
+    End Sub
+
+
+    Private Sub CBX_StageN_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StageComboBox.SelectedIndexChanged
+        If Me.StageComboBox.SelectedIndex < 0 Then Exit Sub
+        Call UpdateTablesGen()
+
+
+    End Sub
+
+
+    Private Sub UpdateTablesGen()
+
+        Me.nDES = Me.DesignSectionComboBox.SelectedIndex
+        Me.MyN = Me.StageComboBox.SelectedIndex
+        Dim iiiPC As Integer = Me.PileComboBox.SelectedIndex
+        Dim iiiPILE As Integer = Me.PileCapComboBox.SelectedIndex
+        Call Update_DGV_StressPoints(ModelInfo.DesignSections(Me.nDES), Me.StressPointsGrid, Me.MyN, iiiPC, iiiPILE)
+        Call Update_DGV_LAT(ModelInfo.DesignSections(Me.nDES), Me.LatGrid, Me.MyN, iiiPC, iiiPILE)
+        Call Update_DGV_AXIAL(ModelInfo.DesignSections(Me.nDES), Me.AxialGrid, Me.MyN, 0, 0)
+
+    End Sub
+
+    Private Sub Update_DGV_StressPoints(ByRef section As DesignSection, ByRef grid As System.Windows.Forms.DataGridView, ByRef stage As Integer, ByRef pileCap As Integer, ByRef pile As Integer)
+
+        grid.Rows.Clear()
+        grid.Columns.Clear()
+        Dim S(,) As String
+
+        If section.IsCalculated = True Then
+
+
+            If section.DeepFNDanalysisMode = MODEFOUNDATION.DEEP_BEAM_ON_ELASTIC_FOUNDATION Then
+
+                section.PileElements(0).Analysis.GenerateStressPointTable(section.PileElements(0).Analysis.StressPoints(stage), S, True, section.ProjectInfo, section.PileElements(0).PileModel)
+
+                GenerateGridFromString(Me.StressPointsGrid, S, True, True)
+
+            ElseIf section.DeepFNDanalysisMode = MODEFOUNDATION.BOTH_PILE_AND_DEEP Then
+                If pileCap < 0 OrElse pile < 0 Then Exit Sub
+
+
+                section.Footings(pileCap).Piles(pile).Element.Analysis.GenerateStressPointTable(section.Footings(pileCap).Piles(pile).Element.Analysis.StressPoints(stage), S, True, section.ProjectInfo, section.PileElements(0).PileModel)
+
+                GenerateGridFromString(Me.StressPointsGrid, S, True, True)
+
+
+            End If
+
+        End If
+
+    End Sub
+
+    Private Sub CopyTableToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CopyTableMenuItem.Click
+        Call CopyDataGridToClipBoard(Me.StressPointsGrid)
+
+    End Sub
+
+    Private Sub DGR_Rclick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles StressPointsGrid.MouseClick
+        If e.Button = Windows.Forms.MouseButtons.Right Then
+            Dim cursorPosition As Drawing.Point = New Drawing.Point()
+            cursorPosition.X = e.Location.X
+            cursorPosition.Y = e.Location.Y + 364
+
+            Me.CopyTableMenuItem.Tag = sender ' we pass the DATAGRID from which the user clicks
+
+
+            Me.GridContextMenu.Show(Me, cursorPosition)
+        End If
+
+    End Sub
+
+
+    Private Sub CBX_PileCap_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PileComboBox.SelectedIndexChanged
+        Me.PileCapComboBox.Items.Clear()
+
+        If Me.DesignSectionComboBox.SelectedIndex < 0 Then Exit Sub
+        Dim iDES As Integer = Me.DesignSectionComboBox.SelectedIndex
+        Dim iFC As Integer = Me.PileComboBox.SelectedIndex
+        If iFC < 0 Then Exit Sub
+        Dim iPILE As Integer = 0
+
+        For Each item In ModelInfo.DesignSections(iDES).Footings(iFC).Piles
+            iPILE += 1
+            Me.PileCapComboBox.Items.Add(iPILE & ". Pile " & item.Element.PileModel.Name)
+        Next
+
+        If iPILE > 0 Then Me.PileCapComboBox.SelectedIndex = 0
+
+    End Sub
+
+    Private Sub CBX_PIle_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PileCapComboBox.SelectedIndexChanged
+        Call UpdateTablesGen()
+    End Sub
+End Class

@@ -1,0 +1,53 @@
+Partial Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents HintLabel As Elegant.Ui.Label
+    Private WithEvents MultFrTextBox As Elegant.Ui.TextBox
+    Private WithEvents MultPanel As Elegant.Ui.Panel
+    Private WithEvents MultCTextBox As Elegant.Ui.TextBox
+    Private WithEvents MultFrLabel As Elegant.Ui.Label
+    Private WithEvents MultCLabel As Elegant.Ui.Label
+    Private WithEvents MainRibbonTab2 As Elegant.Ui.RibbonTabPage
+    Private WithEvents MultRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents CalcLateralButton As Elegant.Ui.Button
+    Private WithEvents LateralRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents LateralAssumeButton As Elegant.Ui.Button
+    Private WithEvents AxialLoadDistributeToggle As Elegant.Ui.ToggleButton
+    Private WithEvents AxialRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents FixityComboBox As Elegant.Ui.ComboBox
+    Private WithEvents FixityRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents LateralLoadTypeComboBox As Elegant.Ui.ComboBox
+    Private WithEvents LateralNoCyclesTextBox As Elegant.Ui.TextBox
+    Private WithEvents NoCyclesRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents FilterBox As Elegant.Ui.ComboBox
+    Private WithEvents LatTestsButton As Elegant.Ui.Button
+    Private WithEvents StartSettingsButton As Elegant.Ui.Button
+    Private WithEvents CodeOptionsSplitButton As Elegant.Ui.SplitButton
+    Private WithEvents PileStrMethodBox As Elegant.Ui.ComboBox
+    Private WithEvents DrilledPileSideRockComboBox As Elegant.Ui.ComboBox
+    Private WithEvents PileSectionsButton As Elegant.Ui.Button
+    Private WithEvents SettleUseOptCheckBox As Elegant.Ui.CheckBox
+    Private WithEvents SettleSeparator As Elegant.Ui.Separator
+    Private WithEvents SptFrictionComboBox As Elegant.Ui.ComboBox
+    Private WithEvents EsoilFromSptCheckBox As Elegant.Ui.CheckBox
+    Private WithEvents SoilPanel As Elegant.Ui.Panel
+    Private WithEvents SuFromSptCheckBox As Elegant.Ui.CheckBox
+    Private WithEvents OcrKoFromSptCheckBox As Elegant.Ui.CheckBox
+    Private WithEvents SoilEstRqdComboBox As Elegant.Ui.ComboBox
+    Private WithEvents PySoilSpringsButton As Elegant.Ui.Button
+    Private WithEvents CheckMethodsButton As Elegant.Ui.Button
+    Private WithEvents ShearStrengthToggle As Elegant.Ui.ToggleButton
+    Private WithEvents SuOrCToggle As Elegant.Ui.ToggleButton
+    Private WithEvents CptSeparator As Elegant.Ui.Separator
+    Private WithEvents CptComboBox As Elegant.Ui.ComboBox
+    Private WithEvents CptPanel As Elegant.Ui.Panel
+    Private WithEvents CptU2Toggle As Elegant.Ui.ToggleButton
+    Private WithEvents CptFsToggle As Elegant.Ui.ToggleButton
+    Private WithEvents CptQtToggle As Elegant.Ui.ToggleButton
+    Private WithEvents CptSbtnToggle As Elegant.Ui.ToggleButton
+    Private WithEvents CptSideMethodComboBox As Elegant.Ui.ComboBox
+    Private WithEvents CptRibbonGroup2 As Elegant.Ui.RibbonGroup
+    Private WithEvents CptLowerSeparator As Elegant.Ui.Separator
+    Private WithEvents LowerPanel As Elegant.Ui.Panel
+    Private WithEvents CaptionLabel As Elegant.Ui.Label
+End Class

@@ -1,0 +1,55 @@
+Partial Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents LeftSplitButton As Elegant.Ui.SplitButton
+    Private WithEvents LeftButton As Elegant.Ui.Button
+    Private WithEvents BridgeEditElementsButton As Elegant.Ui.Button
+    Friend WithEvents CenterSplitButton As Elegant.Ui.SplitButton
+    Friend WithEvents CenterPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents SettleDefaultToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents SettleDefaultAltToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents CenterRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents LimitShaftBox As Elegant.Ui.ComboBox
+    Friend WithEvents ScodesGenEur07Button2 As Elegant.Ui.Button
+    Friend WithEvents ScodesGenEur07SecondButton As Elegant.Ui.Button
+    Friend WithEvents ScodesGenEur07ThirdButton As Elegant.Ui.Button
+    Friend WithEvents RightSplitButton As Elegant.Ui.SplitButton
+    Friend WithEvents RightPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents AdvancedMethodToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents AdvancedMethodAltToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents RightRibbonGroup As Elegant.Ui.RibbonGroup
+    Friend WithEvents DownDragSplitButton As Elegant.Ui.SplitButton
+    Friend WithEvents DownDragPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents DdragMethodToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents DdragMethodAltToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents DdragMethodThirdToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents DdragRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents ResfemToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ResfemSecondToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ResfemThirdToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ResfemFourthToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ResfemFifthToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ResfemSixthToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ResfemSeventhToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ResfemEighthToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ResfemNinthToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents RotationToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents FemRibbonGroup As Elegant.Ui.RibbonGroup
+    Friend WithEvents AnalysisWinklerToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents AnalysisFemToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents MainRibbonTabPage As Elegant.Ui.RibbonTabPage
+    Friend WithEvents TimeHistoriesButton As Elegant.Ui.Button
+    Friend WithEvents RibbonSeparator4 As Elegant.Ui.Separator
+    Friend WithEvents ConsolidationToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents EditConsolidationDatesButton As Elegant.Ui.Button
+    Friend WithEvents ConsolidationRibbonGroup As Elegant.Ui.RibbonGroup
+    Friend WithEvents DynamicSettingsButton As Elegant.Ui.Button
+    Private WithEvents DynamicTimestepComboBox As Elegant.Ui.ComboBox
+    Friend WithEvents SixthActionButton As Elegant.Ui.Button
+    Friend WithEvents VideoRefreshTimer As System.Windows.Forms.Timer
+    Friend WithEvents VideoRibbonGroup As Elegant.Ui.RibbonGroup
+    Friend WithEvents SupportRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents ViewComboBox As Elegant.Ui.ComboBox
+    Private WithEvents SecondaryComboBox As Elegant.Ui.ComboBox
+    Private WithEvents TertiaryComboBox As Elegant.Ui.ComboBox
+End Class

@@ -1,0 +1,52 @@
+Partial Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents LatAnalysisTypeButton As Elegant.Ui.SplitButton
+    Friend WithEvents LatAnalysisTypeMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents LatDefinedToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents LatPushoverToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents LatDynamicToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents LatDefinedClickToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents ScodesGenEur07Button3 As Elegant.Ui.Button
+    Friend WithEvents ScodesGenEur07SecondButton2 As Elegant.Ui.Button
+    Private WithEvents MeshOptionsButton As Elegant.Ui.Button
+    Private WithEvents ConeUpliftButton As Elegant.Ui.Button
+    Friend WithEvents CapPileNotVisibleToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ResultsRotationToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents PrimaryRibbonGroup As Elegant.Ui.RibbonGroup
+    Friend WithEvents ShowSlabStripsToggle As Elegant.Ui.ToggleButton
+    Private WithEvents StripsMxxToggle As Elegant.Ui.ToggleButton
+    Private WithEvents StripsMxxAltToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents StripsMxxThirdToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents SecondSplitButton As Elegant.Ui.SplitButton
+    Friend WithEvents SecondPopupMenu2 As Elegant.Ui.PopupMenu
+    Friend WithEvents FirstSeparator4 As Elegant.Ui.Separator
+    Friend WithEvents FootViewTopRebarsToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents BottomRebarsToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents ShowReinforcementNamesToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents DrawShowLoadsToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents SecondSeparator4 As Elegant.Ui.Separator
+    Friend WithEvents OptimizeReinforcementButton As Elegant.Ui.Button
+    Friend WithEvents ThirdSeparator2 As Elegant.Ui.Separator
+    Friend WithEvents ShowPunchingSurfacesToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents SecondRibbonGroup3 As Elegant.Ui.RibbonGroup
+    Friend WithEvents MainDropDown As Elegant.Ui.DropDown
+    Friend WithEvents ThirdPopupMenu2 As Elegant.Ui.PopupMenu
+    Friend WithEvents TexasConeTxdotToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents TexasConeTxdotAltToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents FourthSeparator2 As Elegant.Ui.Separator
+    Friend WithEvents ForceHardShaleToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents FifthSeparator As Elegant.Ui.Separator
+    Friend WithEvents TexasConeTxdotThirdToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents RockQuToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents FourthPopupMenu2 As Elegant.Ui.PopupMenu
+    Friend WithEvents SixthSeparator As Elegant.Ui.Separator
+    Friend WithEvents WaveOptionsButton As Elegant.Ui.Button
+    Friend WithEvents WaveFloodingToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents SeventhSeparator As Elegant.Ui.Separator
+    Friend WithEvents FloodAnalysisSettingsButton As Elegant.Ui.Button
+    Friend WithEvents FlowFloodingToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents ResultsWavePressuresToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents ResultsFlowPressuresToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents ThirdSplitButton As Elegant.Ui.SplitButton
+End Class

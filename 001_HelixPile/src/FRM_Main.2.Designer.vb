@@ -1,0 +1,54 @@
+Partial Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents CalcSelectedButton As Elegant.Ui.Button
+    Private WithEvents CalcAllButton As Elegant.Ui.Button
+    Private WithEvents MaterialsButton As Elegant.Ui.Button
+    Private WithEvents SteelButton As Elegant.Ui.Button
+    Private WithEvents HelicalTab As Elegant.Ui.RibbonTabPage
+    Private WithEvents FirstRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents EditLoadsButton As Elegant.Ui.Button
+    Private WithEvents SecondRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents ScodesEditSplitButton As Elegant.Ui.SplitButton
+    Private WithEvents AnalysisLabel As Elegant.Ui.Label
+    Private WithEvents CodeDropDown As Elegant.Ui.DropDown
+    Private WithEvents ScodesGenEur07Button As Elegant.Ui.Button
+    Private WithEvents ScodesGenEur07ToggleButton As Elegant.Ui.ToggleButton
+    Private WithEvents ScodesGenEur07ButtonTwo As Elegant.Ui.Button
+    Private WithEvents ScodesGenEur07ButtonThree As Elegant.Ui.Button
+    Private WithEvents ScodesGenEur07ButtonFour As Elegant.Ui.Button
+    Private WithEvents ScodesGenEur07ButtonFive As Elegant.Ui.Button
+    Private WithEvents CodeButton As Elegant.Ui.Button
+    Private WithEvents SelectSoilCodeButton As Elegant.Ui.Button
+    Private WithEvents SecondRibbonTab2 As Elegant.Ui.RibbonTabPage
+    Private WithEvents FsGeoGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents FsShaftTextBox As Elegant.Ui.TextBox
+    Private WithEvents RibbonSeparator2 As Elegant.Ui.Separator
+    Private WithEvents FsStrTextBox As Elegant.Ui.TextBox
+    Private WithEvents BearingFsInput As Elegant.Ui.TextBox
+    Private WithEvents FourthRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents SecondaryDropDown As Elegant.Ui.DropDown
+    Private WithEvents DrainedDrainedButton As Elegant.Ui.Button
+    Private WithEvents DrainedUndrainedButton As Elegant.Ui.Button
+    Private WithEvents DrainedSelectUndrainedButton As Elegant.Ui.Button
+    Private WithEvents FifthRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents SteelCodeDropDown As Elegant.Ui.DropDown
+    Private WithEvents StrcEurButton As Elegant.Ui.Button
+    Private WithEvents StrcEurButtonTwo As Elegant.Ui.Button
+    Private WithEvents StrcEurButtonThree As Elegant.Ui.Button
+    Private WithEvents StrcEurButtonFour As Elegant.Ui.Button
+    Private WithEvents StrcEurButtonFive As Elegant.Ui.Button
+    Private WithEvents FirstSeparator2 As Elegant.Ui.Separator
+    Private WithEvents SecondSeparator2 As Elegant.Ui.Separator
+    Private WithEvents StrcEurButtonSix As Elegant.Ui.Button
+    Private WithEvents ThirdRibbonTab2 As Elegant.Ui.RibbonTabPage
+    Private WithEvents SixthRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents WhatIsNewButton As Elegant.Ui.Button
+    Private WithEvents OpenHelpManualButton As Elegant.Ui.Button
+    Private WithEvents SpareButton As Elegant.Ui.Button
+    Private WithEvents OpenTheoryManButton As Elegant.Ui.Button
+    Private WithEvents SeventhRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents ExtraActionButton As Elegant.Ui.Button
+    Private WithEvents ExtraActionButtonTwo As Elegant.Ui.Button
+    Private WithEvents SteelCodeOption5 As Elegant.Ui.Button
+End Class

@@ -1,0 +1,365 @@
+Imports ETABSv1
+Imports GMap.NET
+Imports GMap.NET.WindowsForms
+Imports GMap.NET.WindowsForms.Markers
+Imports Microsoft.Office.Interop
+Imports OpenTK.Graphics.OpenGL
+Imports OpenTK.GLControl
+Imports SAP2000v1
+Imports System.Drawing.Drawing2D
+Imports System.Runtime.InteropServices
+Imports System.Windows.Forms.DataVisualization.Charting
+Imports System.Xml.Serialization
+
+Partial Public Class FRM_Main
+    Inherits Form
+
+    Private Sub CBX_dynamicTimestepView_SelectedIndexChanged(sender As Object, e As EventArgs) Handles DynamicTimestepComboBox.SelectedIndexChanged
+        Dim dsInd As Integer = SelectedLoadCase
+        Dim stageidx As Integer = Math.Max(0, Math.Min(Project3D.DesignSections(SelectedLoadCase).CurrentStage, Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
+        If Project3D.DesignSections(SelectedLoadCase).Stages(stageidx).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Dynamic And Project3D.DesignSections(SelectedLoadCase).IsCalculated Then
+            If Project3D.DesignSections(SelectedLoadCase).ModelType = FEModel.SSI_FEM_Cmd Then
+                If Project3D.DesignSections(SelectedLoadCase).DeepFNDanalysisMode = AnalysisModeFNDN.SSI_ Then
+                    copypileStressComponents(Project3D.DesignSections(SelectedLoadCase).Piles(0).Response.PileProfiles(stageidx).PYpileRES, Project3D.DesignSections(SelectedLoadCase).Piles(0).Response.PileProfiles(stageidx).PYpileResultLists(DynamicTimestepComboBox.SelectedIndex))
+                    Call refreshViews()
+                ElseIf Project3D.DesignSections(SelectedLoadCase).DeepFNDanalysisMode = AnalysisModeFNDN.StrFEMinterface Then
+                    If DynamicTimestepComboBox.SelectedIndex > -1 Then
+                        Project3D.DesignSections(SelectedLoadCase).Footings(0).SlabResults(stageidx) = Project3D.DesignSections(SelectedLoadCase).Footings(0).SlabResultHistory(stageidx)(DynamicTimestepComboBox.SelectedIndex)
+                        For jj As Integer = 0 To Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress.Count - 1
+                            copypileStressComponents(Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx).PYpileRES, Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx).PYpileResultLists(DynamicTimestepComboBox.SelectedIndex))
+
+                            Dim int0nii As New PileModel
+                            With int0nii
+                                .InterpolateStresspointfor3D(SATYPE.paxial, Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx), 0, 0, 0)
+                                Call int0nii.SetMaxMinStressPointVals(Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx))
+                            End With
+                        Next
+                    End If
+                    refreshViews()
+                End If
+            Else
+                If Project3D.DesignSections(SelectedLoadCase).ModelType = FEModel.External_FEM Then
+                    If DynamicTimestepComboBox.SelectedIndex > -1 Then
+                        Project3D.DesignSections(SelectedLoadCase).eq = DynamicTimestepComboBox.SelectedIndex
+                        Project3D.DesignSections(SelectedLoadCase).ImportOutputFEM(SelectedLoadCase)
+                        Call refreshViews()
+                    End If
+                End If
+            End If
+        End If
+    End Sub
+    Friend Sub copypileStressComponents(ByRef a() As PileResult, ByRef b() As PileResult)
+        For i As Integer = 0 To a.GetUpperBound(0)
+            a(i).MTOP_XX = b(i).MTOP_XX
+            a(i).MomentBottom = b(i).MomentBottom
+            a(i).ShearTop = b(i).ShearTop
+            a(i).ShearBottom = b(i).ShearBottom
+            a(i).MomentYYTop = b(i).MomentYYTop
+            a(i).MomentYYBottom = b(i).MomentYYBottom
+            a(i).ShearYYTop = b(i).ShearYYTop
+            a(i).ShearYYBottom = b(i).ShearYYBottom
+            a(i).M_XX_Min = b(i).M_XX_Min
+            a(i).M_YY = b(i).M_YY
+            a(i).M_12 = b(i).M_12
+            a(i).M_max = b(i).M_max
+            a(i).M_min = b(i).M_min
+            a(i).M_Top = b(i).M_Top
+            a(i).M_Bot = b(i).M_Bot
+            a(i).M_l = b(i).M_l
+            a(i).M_r = b(i).M_r
+            a(i).Vx = b(i).Vx
+            a(i).Vy = b(i).Vy
+            a(i).Vz = b(i).Vz
+            a(i).DX = b(i).DX
+            a(i).DY = b(i).DY
+            a(i).DZ = b(i).DZ
+            a(i).ResultantS = b(i).ResultantS
+            a(i).Deflection = b(i).Deflection
+            a(i).Urot_x = b(i).Urot_x
+            a(i).Urot_y = b(i).Urot_y
+            a(i).Urot_z = b(i).Urot_z
+            a(i).Rvert = b(i).Rvert
+            a(i).Rhorz = b(i).Rhorz
+            a(i).Rvert_comp = b(i).Rvert_comp
+            a(i).Rvert_Uplift = b(i).Rvert_Uplift
+            a(i).Umax = b(i).Umax
+            a(i).Umin = b(i).Umin
+            a(i).Paxial = b(i).Paxial
+            a(i).PyFH = b(i).PyFH
+        Next
+    End Sub
+    Sub updateDynamicPropertieS()
+        DynamicTimestepComboBox.Items.Clear()
+
+        Dim dsInd As Integer = SelectedLoadCase
+        Dim stageidx As Integer = Math.Max(0, Math.Min(Project3D.DesignSections(SelectedLoadCase).CurrentStage, Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
+        If Project3D.DesignSections(SelectedLoadCase).Stages(stageidx).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Dynamic Then
+            VideoRibbonGroup.Enabled = True
+            For i = 0 To Project3D.DesignSections(SelectedLoadCase).Stages(stageidx).StageInfo.ThisStageLoads.DYN_N - 1
+                DynamicTimestepComboBox.Items.Add("dt = " & i * Project3D.DesignSections(SelectedLoadCase).Stages(stageidx).StageInfo.ThisStageLoads.DYN_dt)
+            Next
+        End If
+    End Sub
+    Friend Sub analysisResultsPilegroupSLabDyn(ByRef pileGroupSlabResults As DeformationPlot, pileGroupFolder As String, ByRef imp_disp As Boolean, ByRef reactImported As Boolean, Optional ByRef anfolder As String = "")
+        Dim deletefiles As Boolean = ShowHints
+
+        Dim fname As String = pileGroupFolder & "\disp" & anfolder & ".txt"
+        Call UnitConversions.WaitFileToOpen(fname)
+        Call UnitConversions.WaitIfFileExists(pileGroupFolder & "\disp" & anfolder & ".txt")
+        Dim pt_file As String = pileGroupFolder & "\disp" & anfolder & ".txt"
+        Dim objReader As New System.IO.StreamReader(pt_file)
+        Dim line As String
+        Dim listArray As String()
+        Dim strArray0 As String() = New String(2) {}
+        strArray0(0) = ","
+        strArray0(1) = " "
+        Dim ln As Integer = 0
+        Do While objReader.EndOfStream = False
+            line = objReader.ReadLine
+            listArray = line.Split(strArray0, StringSplitOptions.RemoveEmptyEntries)
+            pileGroupSlabResults.Dx.Add(listArray(0) * CountryLookup.GeneralInfo.DIST_GEN_M)
+            pileGroupSlabResults.Dy.Add(listArray(1) * CountryLookup.GeneralInfo.DIST_GEN_M)
+            pileGroupSlabResults.Dz.Add(listArray(3) * CountryLookup.GeneralInfo.DIST_GEN_M)
+            ln = ln + 1
+        Loop
+        objReader.Dispose()
+
+        pileGroupSlabResults.DuInElements
+        pileGroupSlabResults.getDuMinMax
+        If imp_disp Then
+            Dim tlist As List(Of Double) = pileGroupSlabResults.WorkBuffer
+            fname = pileGroupFolder & "\rectf" & anfolder & ".txt"
+            Call UnitConversions.WaitFileToOpen(fname)
+            Call UnitConversions.WaitIfFileExists(pileGroupFolder & "\rectf" & anfolder & ".txt")
+
+            pt_file = pileGroupFolder & "\rectf" & anfolder & ".txt"
+            objReader = New System.IO.StreamReader(pt_file)
+            ln = 0
+            Do While objReader.EndOfStream = False
+                line = objReader.ReadLine
+                listArray = line.Split(strArray0, StringSplitOptions.RemoveEmptyEntries)
+                pileGroupSlabResults.ContourSeries5.Add(listArray(0) / tlist(ln))
+                ln = ln + 1
+            Loop
+            objReader.Dispose()
+            pileGroupSlabResults.reactionInElements
+            pileGroupSlabResults.getReactionMinMax()
+        Else
+            For ln = 0 To pileGroupSlabResults.Dx.Count - 1
+                pileGroupSlabResults.ContourSeries5.Add(0)
+            Next
+        End If
+        fname = pileGroupFolder & "\stressv" & anfolder & ".txt"
+        Call UnitConversions.WaitFileToOpen(fname)
+        Call UnitConversions.WaitIfFileExists(pileGroupFolder & "\stressv" & anfolder & ".txt")
+        pt_file = pileGroupFolder & "\stressv" & anfolder & ".txt"
+        objReader = New System.IO.StreamReader(pt_file)
+        ln = 0
+        Do While objReader.EndOfStream = False
+            line = objReader.ReadLine
+            listArray = line.Split(strArray0, StringSplitOptions.RemoveEmptyEntries)
+            pileGroupSlabResults.Quads(ln).S11g(0) = listArray(0)
+            pileGroupSlabResults.Quads(ln).S22g(0) = listArray(1)
+            pileGroupSlabResults.Quads(ln).S12g(0) = listArray(3)
+            pileGroupSlabResults.Quads(ln).M11g(0) = listArray(2)
+            pileGroupSlabResults.Quads(ln).M22g(0) = listArray(15)
+            pileGroupSlabResults.Quads(ln).M12g(0) = listArray(16)
+            pileGroupSlabResults.Quads(ln).Q1g(0) = listArray(17)
+            pileGroupSlabResults.Quads(ln).Q2g(0) = listArray(18)
+
+            pileGroupSlabResults.Quads(ln).S11g(1) = listArray(19)
+            pileGroupSlabResults.Quads(ln).S22g(1) = listArray(20)
+            pileGroupSlabResults.Quads(ln).S12g(1) = listArray(21)
+            pileGroupSlabResults.Quads(ln).M11g(1) = listArray(22)
+            pileGroupSlabResults.Quads(ln).M22g(1) = listArray(23)
+            pileGroupSlabResults.Quads(ln).M12g(1) = listArray(24)
+            pileGroupSlabResults.Quads(ln).Q1g(1) = listArray(25)
+            pileGroupSlabResults.Quads(ln).Q2g(1) = listArray(26)
+
+            pileGroupSlabResults.Quads(ln).S11g(3) = listArray(27)
+            pileGroupSlabResults.Quads(ln).S22g(3) = listArray(28)
+            pileGroupSlabResults.Quads(ln).S12g(3) = listArray(14)
+            pileGroupSlabResults.Quads(ln).M11g(3) = listArray(66)
+            pileGroupSlabResults.Quads(ln).M22g(3) = listArray(42)
+            pileGroupSlabResults.Quads(ln).M12g(3) = listArray(67)
+            pileGroupSlabResults.Quads(ln).Q1g(3) = listArray(68)
+            pileGroupSlabResults.Quads(ln).Q2g(3) = listArray(69)
+
+            pileGroupSlabResults.Quads(ln).S11g(2) = listArray(70)
+            pileGroupSlabResults.Quads(ln).S22g(2) = listArray(71)
+            pileGroupSlabResults.Quads(ln).S12g(2) = listArray(72)
+            pileGroupSlabResults.Quads(ln).M11g(2) = listArray(73)
+            pileGroupSlabResults.Quads(ln).M22g(2) = listArray(74)
+            pileGroupSlabResults.Quads(ln).M12g(2) = listArray(75)
+            pileGroupSlabResults.Quads(ln).Q1g(2) = listArray(76)
+            pileGroupSlabResults.Quads(ln).Q2g(2) = listArray(43)
+            pileGroupSlabResults.Quads(ln).allocateStressesandRotate()
+            ln = ln + 1
+        Loop
+        objReader.Dispose()
+
+        pileGroupSlabResults.SmoothingStresses()
+        pileGroupSlabResults.getStressMinMax()
+
+        If deletefiles = False Then
+            My.Computer.FileSystem.DeleteFile(pileGroupFolder & "\disp" & anfolder & ".txt")
+            My.Computer.FileSystem.DeleteFile(pileGroupFolder & "\stressv" & anfolder & ".txt")
+        End If
+        If reactImported Then
+            FileUtilities.DefaultLog.WriteMSG("Importing reactions for " & pileGroupFolder & "\..." & vbNewLine)
+            fname = pileGroupFolder & "\reacts.txt"
+            Call UnitConversions.WaitFileToOpen(fname)
+            Call UnitConversions.WaitIfFileExists(pileGroupFolder & "\reacts.txt")
+            getPushoverFYpilegroup(pileGroupFolder, pileGroupSlabResults, 0)
+            If deletefiles = False Then
+                My.Computer.FileSystem.DeleteFile(pileGroupFolder & "\pu.txt")
+            End If
+        End If
+    End Sub
+    Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click
+        If DynVideoPause Then
+            If DynamicTimestepComboBox.SelectedIndex < DynamicTimestepComboBox.Items.Count - 1 Then
+                VideoRefreshTimer.Interval = 45
+                DynVideoPause = False
+                Call VideoRefreshTimer.Start()
+            End If
+        Else
+            Call VideoRefreshTimer.Stop()
+            DynVideoPause = True
+
+        End If
+    End Sub
+    Private Sub VideoTimer_Tick(sender As Object, e As EventArgs) Handles VideoRefreshTimer.Tick
+        If DynamicTimestepComboBox.SelectedIndex < DynamicTimestepComboBox.Items.Count - 1 Then
+            DynamicTimestepComboBox.SelectedIndex = DynamicTimestepComboBox.SelectedIndex + 1
+        End If
+        If DynamicTimestepComboBox.SelectedIndex = DynamicTimestepComboBox.Items.Count - 1 Then Call VideoRefreshTimer.Stop()
+    End Sub
+    Private Sub BTN_DynamicSettings_Click(sender As Object, e As EventArgs) Handles BTN_DynamicSettings.Click
+        Dim DesignsectionInd As Integer = SelectedLoadCase
+        Dim st As Integer = Math.Max(0, Math.Min(Project3D.DesignSections(SelectedLoadCase).CurrentStage, Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
+
+        Dim frmeditfire As New FRM_DynamicAnalysisOptions(Project3D.DesignSections(DesignsectionInd), st)
+        frmeditfire.ShowDialog()
+        Try
+            Call ExamineAllLinks(DesignsectionInd, Project3D.DesignSections)
+            Update_DesignSectionElegant(DesignSectionList, Project3D.DesignSections)
+        Catch ex As Exception
+
+        End Try
+
+
+        Call refreshViews()
+    End Sub
+
+    Private Sub GroupBox1_Enter(sender As Object, e As EventArgs) Handles GroupBox1.Enter
+
+    End Sub
+
+
+    Private Sub TOG_ANALYSIS_WINKLER_PressedChanged(sender As Object, e As EventArgs) Handles TOG_ANALYSIS_WINKLER.PressedChanged
+
+    End Sub
+
+    Private Sub TOG_LAT_DEFINED_PressedChanged(sender As Object, e As EventArgs) Handles LatDefinedToggle.Click, LatPushoverToggle.Click, LatDynamicToggle.Click, LatStaticToggle.Click
+        Dim js As Integer = sender.Value
+    End Sub
+    Private Sub TOG_LAT_DEFINED_PressedChanged_1(sender As Object, e As EventArgs) Handles LatDefinedToggle.PressedChanged
+        If MyTabsAreUpdatingNow Then Exit Sub
+
+        Try
+            Dim parind As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim st As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            If Project3D.DesignSections(parind).Stages(st).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Winkler Then Exit Sub
+            Dim chngeTo As Integer = AnalysisType.Winkler
+            Dim StartStage As Integer = st, EndStage As Integer = st
+            If ApplyToAllStages(Project3D.DesignSections(parind)) Then
+                StartStage = 0
+                EndStage = Project3D.DesignSections(parind).Stages.Count - 1
+            End If
+            For j = StartStage To EndStage
+                Project3D.DesignSections(parind).Stages(j).StageInfo.ThisStageLoads.AnalysisType = chngeTo
+
+            Next
+            LatAnalysisTypeButton.Text = LatDefinedToggle.Text
+            LatAnalysisTypeButton.DefaultLargeImage = LatDefinedToggle.DefaultLargeImage
+            LatAnalysisTypeButton.DefaultSmallImage = LatDefinedToggle.DefaultSmallImage
+            Call ExamineAllLinks(parind, Project3D.DesignSections)
+
+            Call refreshViews()
+            Me.Invalidate()
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+    Private Sub TOG_LAT_PUSHOVER_PressedChanged(sender As Object, e As EventArgs) Handles LatPushoverToggle.PressedChanged
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Try
+            Dim parind As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim st As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            If Project3D.DesignSections(parind).Stages(st).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Push Then Exit Sub
+            Dim chngeTo As Integer = AnalysisType.Push
+            Dim StartStage As Integer = st, EndStage As Integer = st
+            If ApplyToAllStages(Project3D.DesignSections(parind)) Then
+                StartStage = 0
+                EndStage = Project3D.DesignSections(parind).Stages.Count - 1
+            End If
+            For j = StartStage To EndStage
+                Project3D.DesignSections(parind).Stages(j).StageInfo.ThisStageLoads.AnalysisType = chngeTo
+
+            Next
+            LatAnalysisTypeButton.Text = LatPushoverToggle.Text
+            LatAnalysisTypeButton.DefaultLargeImage = LatPushoverToggle.DefaultLargeImage
+            LatAnalysisTypeButton.DefaultSmallImage = LatPushoverToggle.DefaultSmallImage
+            Call ExamineAllLinks(parind, Project3D.DesignSections)
+
+            Call refreshViews()
+            Me.Invalidate()
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+    Private Sub TOG_LAT_DYNAMIC_PressedChanged(sender As Object, e As EventArgs) Handles LatDynamicToggle.PressedChanged
+        If MyTabsAreUpdatingNow Then Exit Sub
+        Try
+            Dim parind As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim st As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            If Project3D.DesignSections(parind).Stages(st).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Dynamic Then Exit Sub
+            Dim chngeTo As Integer = AnalysisType.Dynamic
+            Dim StartStage As Integer = st, EndStage As Integer = st
+            If ApplyToAllStages(Project3D.DesignSections(parind)) Then
+                StartStage = 0
+                EndStage = Project3D.DesignSections(parind).Stages.Count - 1
+            End If
+            For j = StartStage To EndStage
+                Project3D.DesignSections(parind).Stages(j).StageInfo.ThisStageLoads.AnalysisType = chngeTo
+
+            Next
+            LatAnalysisTypeButton.Text = LatDynamicToggle.Text
+            LatAnalysisTypeButton.DefaultLargeImage = LatDynamicToggle.DefaultLargeImage
+            LatAnalysisTypeButton.DefaultSmallImage = LatDynamicToggle.DefaultSmallImage
+            Call ExamineAllLinks(parind, Project3D.DesignSections)
+            Call refreshViews()
+            Me.Invalidate()
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Private Sub SPLT_LAT_ANALYSIS_TYPE_ButtonClick(sender As Object, e As EventArgs) Handles LatAnalysisTypeButton.ButtonClick
+        Dim parind As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+        Dim st As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+        If LatAnalysisTypeButton.Text = LatDefinedToggle.Text Then
+
+        ElseIf LatAnalysisTypeButton.Text = LatPushoverToggle.Text Then
+            Dim frmeditfire As New FRM_pushoveroptions(parind, st)
+            frmeditfire.ShowDialog()
+        ElseIf LatAnalysisTypeButton.Text = LatDynamicToggle.Text Then
+            Dim frmeditfire As New FRM_DynamicAnalysisOptions(Project3D.DesignSections(parind), st)
+            frmeditfire.ShowDialog()
+        End If
+    End Sub
+End Class

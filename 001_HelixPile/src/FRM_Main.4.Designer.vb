@@ -1,0 +1,54 @@
+Partial Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents PrimaryToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ResultsStrButton As Elegant.Ui.ToggleButton
+    Private WithEvents ShowMcapToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ShowVcapToggle As Elegant.Ui.ToggleButton
+    Private WithEvents MainRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents ResultsShtWallButton As Elegant.Ui.ToggleButton
+    Private WithEvents SecondaryToggle As Elegant.Ui.ToggleButton
+    Private WithEvents TertiaryToggle As Elegant.Ui.ToggleButton
+    Private WithEvents QuaternaryToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ResultsQButton As Elegant.Ui.ToggleButton
+    Private WithEvents ResultsEqButton As Elegant.Ui.ToggleButton
+    Private WithEvents ExtraToggleOne As Elegant.Ui.ToggleButton
+    Private WithEvents ResultsUwallButton As Elegant.Ui.ToggleButton
+    Private WithEvents ExtraToggleTwo As Elegant.Ui.ToggleButton
+    Private WithEvents SecondRibbonGroup2 As Elegant.Ui.RibbonGroup
+    Private WithEvents ShowCriticalToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ShowCylinderToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ShowPlateMethodToggle As Elegant.Ui.ToggleButton
+    Private WithEvents FirstSeparator3 As Elegant.Ui.Separator
+    Private WithEvents ShowTensionToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ThirdRibbonGroup2 As Elegant.Ui.RibbonGroup
+    Private WithEvents TransparencyScrollBar As Elegant.Ui.VerticalScrollBar
+    Private WithEvents ModelTransparentToggle As Elegant.Ui.ToggleButton
+    Private WithEvents RibbonTabPage As Elegant.Ui.RibbonTabPage
+    Private WithEvents FourthRibbonGroup2 As Elegant.Ui.RibbonGroup
+    Private WithEvents ReportOptionsSplitButton As Elegant.Ui.SplitButton
+    Private WithEvents FifthRibbonGroup2 As Elegant.Ui.RibbonGroup
+    Private WithEvents ExtraButtonOne As Elegant.Ui.Button
+    Private WithEvents ShowSummaryButton As Elegant.Ui.Button
+    Private WithEvents ShowSummaryAltButton As Elegant.Ui.Button
+    Private WithEvents SixthRibbonGroup2 As Elegant.Ui.RibbonGroup
+    Private WithEvents PrintScreenButton As Elegant.Ui.Button
+    Private WithEvents TiebackUserCheck As Elegant.Ui.CheckBox
+    Private WithEvents SeventhRibbonGroup2 As Elegant.Ui.RibbonGroup
+    Private WithEvents UseWallFsCheck As Elegant.Ui.CheckBox
+    Private WithEvents WallFsInput As Elegant.Ui.TextBox
+    Private WithEvents EighthRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents DcpComboBox As Elegant.Ui.ComboBox
+    Private WithEvents CustomLayersToggle As Elegant.Ui.ToggleButton
+    Private WithEvents SecondSeparator3 As Elegant.Ui.Separator
+    Private WithEvents ThirdSeparator As Elegant.Ui.Separator
+    Private WithEvents CustomLineButton As Elegant.Ui.ToggleButton
+    Private WithEvents ResetCustomLayersButton As Elegant.Ui.Button
+    Private WithEvents FourthSeparator As Elegant.Ui.Separator
+    Private WithEvents SptSplitButton As Elegant.Ui.SplitButton
+    Private WithEvents CloneDsSptButton As Elegant.Ui.Button
+    Private WithEvents DefaultActionButton As Elegant.Ui.Button
+    Private WithEvents StageDropDown As Elegant.Ui.DropDown
+    Private WithEvents StageAddButton As Elegant.Ui.Button
+    Private WithEvents StageDeleteButton As Elegant.Ui.Button
+End Class

@@ -1,0 +1,56 @@
+Partial Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents StageInsertButton As Elegant.Ui.Button
+    Private WithEvents StageCopyButton As Elegant.Ui.Button
+    Private WithEvents StagePasteButton As Elegant.Ui.Button
+    Private WithEvents StageSeparator As Elegant.Ui.Separator
+    Private WithEvents StagePanel As Elegant.Ui.Panel
+    Private WithEvents PileNameLabel As Elegant.Ui.Label
+    Private WithEvents OptionLabel As Elegant.Ui.Label
+    Private WithEvents OptimizeDepthCheckBox As Elegant.Ui.CheckBox
+    Private WithEvents DepthStepLabel As Elegant.Ui.Label
+    Private WithEvents DeltaDepthInput As Elegant.Ui.NumericUpDown
+    Private WithEvents MaxDepthLabel As Elegant.Ui.Label
+    Private WithEvents MaxDepthInput As Elegant.Ui.NumericUpDown
+    Private WithEvents ResultsSettlement2ToggleButton As Elegant.Ui.ToggleButton
+    Private WithEvents ResultsPanel As Elegant.Ui.Panel
+    Private WithEvents ResultsDetailPanel As Elegant.Ui.Panel
+    Private WithEvents ResultsSeparator As Elegant.Ui.Separator
+    Private WithEvents PyTableButton As Elegant.Ui.Button
+    Private WithEvents LoadTestGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents LoadTestComboBox As Elegant.Ui.ComboBox
+    Private WithEvents LoadTestsButton As Elegant.Ui.Button
+    Private WithEvents LoadTestDataToggle As Elegant.Ui.ToggleButton
+    Private WithEvents LoadTestSeparator As Elegant.Ui.Separator
+    Private WithEvents CapStrAllToggleButton As Elegant.Ui.ToggleButton
+    Private WithEvents CapStrUltToggleButton As Elegant.Ui.ToggleButton
+    Private WithEvents WizardButton As Elegant.Ui.Button
+    Private WithEvents WizardRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents TorqueFactorBox As Elegant.Ui.ComboBox
+    Private WithEvents TorqueProfileSeparator As Elegant.Ui.Separator
+    Private WithEvents ProfileSplitButton As Elegant.Ui.SplitButton
+    Private WithEvents ProfileButton As Elegant.Ui.Button
+    Private WithEvents ProfileSecondButton As Elegant.Ui.Button
+    Private WithEvents ProfileCheck As Elegant.Ui.CheckBox
+    Private WithEvents TorqueResultToggleButton As Elegant.Ui.ToggleButton
+    Private WithEvents StressPointsButton As Elegant.Ui.Button
+    Private WithEvents TorqueCapResultToggleButton As Elegant.Ui.ToggleButton
+    Private WithEvents TorqueTablesButton As Elegant.Ui.Button
+    Private WithEvents ResultsRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents SettingsRibbonGroup2 As Elegant.Ui.RibbonGroup
+    Private WithEvents IncludeShaftFrictionBox As Elegant.Ui.CheckBox
+    Private WithEvents BearingMethodBox As Elegant.Ui.ComboBox
+    Private WithEvents BearingPanel As Elegant.Ui.Panel
+    Private WithEvents ShaftPanel As Elegant.Ui.Panel
+    Private WithEvents ShaftSeparator As Elegant.Ui.Separator
+    Private WithEvents AdhesionModeBox As Elegant.Ui.ComboBox
+    Private WithEvents CreductionsPanel As Elegant.Ui.Panel
+    Private WithEvents CreductionsGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents OutputPanel As Elegant.Ui.Panel
+    Private WithEvents InputPanel As Elegant.Ui.Panel
+    Private WithEvents OutputLabel As Elegant.Ui.Label
+    Private WithEvents InputLabel As Elegant.Ui.Label
+    Private WithEvents DfrcBox As Elegant.Ui.TextBox
+    Private WithEvents DfrcLabel As Elegant.Ui.Label
+End Class

@@ -1,0 +1,53 @@
+Partial Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents DfrpBox As Elegant.Ui.TextBox
+    Private WithEvents DfrpHeaderLabel As Elegant.Ui.Label
+    Private WithEvents DfrpUnitLabel As Elegant.Ui.Label
+    Private WithEvents DfrpNoteLabel As Elegant.Ui.Label
+    Private WithEvents DfrpRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents CylinderMethodBox As Elegant.Ui.ComboBox
+    Private WithEvents CylinderMethodLabel As Elegant.Ui.Label
+    Private WithEvents CdensTextBox As Elegant.Ui.TextBox
+    Private WithEvents ShaftDisturbBox As Elegant.Ui.CheckBox
+    Private WithEvents ShaftDisturbCTextBox As Elegant.Ui.TextBox
+    Private WithEvents ShaftDisturbRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents ExamineCorrosionCheck As Elegant.Ui.CheckBox
+    Private WithEvents CorrosionPanel As Elegant.Ui.Panel
+    Private WithEvents DesignTimeTextBox As Elegant.Ui.TextBox
+    Private WithEvents CorMethodComboBox As Elegant.Ui.ComboBox
+    Private WithEvents EditPileButton As Elegant.Ui.Button
+    Private WithEvents MainRibbonTab As Elegant.Ui.RibbonTabPage
+    Private WithEvents EditPileRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents PerformSettlementCheck As Elegant.Ui.CheckBox
+    Private WithEvents SettlementPanel As Elegant.Ui.Panel
+    Private WithEvents DefineCapFromPyCheck As Elegant.Ui.CheckBox
+    Private WithEvents SettlementCorrosionCheck As Elegant.Ui.CheckBox
+    Private WithEvents SettlementGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents PyRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents PyCriteriaButton As Elegant.Ui.Button
+    Private WithEvents PyPanel As Elegant.Ui.Panel
+    Private WithEvents RmTextBox As Elegant.Ui.TextBox
+    Private WithEvents RmLabel As Elegant.Ui.Label
+    Private WithEvents YmaxTextBox As Elegant.Ui.TextBox
+    Private WithEvents YmaxLabel As Elegant.Ui.Label
+    Private WithEvents AeffLabel As Elegant.Ui.Label
+    Private WithEvents AeffTextBox As Elegant.Ui.TextBox
+    Private WithEvents AxialLoadLabel As Elegant.Ui.Label
+    Private WithEvents AxialLoadUnitLabel As Elegant.Ui.Label
+    Private WithEvents AxialLoadToggle As Elegant.Ui.ToggleButton
+    Private WithEvents AxialUltResultsToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ShowAllGeoCapsToggle As Elegant.Ui.ToggleButton
+    Private WithEvents BearingFormulaBox As Elegant.Ui.ComboBox
+    Private WithEvents CfTab0ToggleOne As Elegant.Ui.ToggleButton
+    Private WithEvents CfTab0ToggleTwo As Elegant.Ui.ToggleButton
+    Private WithEvents CfTab0ToggleThree As Elegant.Ui.ToggleButton
+    Private WithEvents CfTab0ToggleFour As Elegant.Ui.ToggleButton
+    Private WithEvents CfTabToggleFive As Elegant.Ui.ToggleButton
+    Private WithEvents CfTab0ToggleSix As Elegant.Ui.ToggleButton
+    Private WithEvents KnowledgeBaseButton As Elegant.Ui.Button
+    Private WithEvents AdditionalMultCheckBox As Elegant.Ui.CheckBox
+    Private WithEvents AdditionalMultipliersPanel As Elegant.Ui.Panel
+    Private WithEvents TertiaryPanel As Elegant.Ui.Panel
+    Private WithEvents FooterLabel As Elegant.Ui.Label
+End Class

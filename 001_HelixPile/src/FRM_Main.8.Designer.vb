@@ -1,0 +1,50 @@
+Partial Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents PercentBox As Elegant.Ui.TextBox
+    Private WithEvents ModeDropDown As Elegant.Ui.DropDown
+    Private WithEvents StandardButton0 As Elegant.Ui.Button
+    Private WithEvents StandardButton1 As Elegant.Ui.Button
+    Private WithEvents StandardButton2 As Elegant.Ui.Button
+    Private WithEvents StandardButton3 As Elegant.Ui.Button
+    Private WithEvents StandardButton4 As Elegant.Ui.Button
+    Private WithEvents StandardButton5 As Elegant.Ui.Button
+    Private WithEvents RibbonSeparator3 As Elegant.Ui.Separator
+    Private WithEvents TipMethodComboBox As Elegant.Ui.ComboBox
+    Private WithEvents TipAdvancedButton As Elegant.Ui.Button
+    Private WithEvents TrapezoidalLoadsButton As Elegant.Ui.Button
+    Private WithEvents MainRibbonTab3 As Elegant.Ui.RibbonTabPage
+    Private WithEvents PileRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents DeepModeToggle0 As Elegant.Ui.ToggleButton
+    Private WithEvents DeepModeToggle1 As Elegant.Ui.ToggleButton
+    Private WithEvents AnalysisRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents EditPileCapButton As Elegant.Ui.Button
+    Private WithEvents EditRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents MainPanel As Elegant.Ui.Panel
+    Private WithEvents ProfileComboBox As Elegant.Ui.ComboBox
+    Private WithEvents EditProfileButton As Elegant.Ui.Button
+    Private WithEvents XAxisToggle As Elegant.Ui.ToggleButton
+    Private WithEvents XAxisToggle2 As Elegant.Ui.ToggleButton
+    Private WithEvents ResultRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents DsPlanButton As Elegant.Ui.Button
+    Private WithEvents PlanRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents PlanButton As Elegant.Ui.Button
+    Private WithEvents CapRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents CapDyyToggle1 As Elegant.Ui.ToggleButton
+    Private WithEvents CapDyyToggle2 As Elegant.Ui.ToggleButton
+    Private WithEvents CapDownwardToggle As Elegant.Ui.ToggleButton
+    Private WithEvents CapDyyToggle4 As Elegant.Ui.ToggleButton
+    Private WithEvents CapDyyToggle5 As Elegant.Ui.ToggleButton
+    Private WithEvents CapDyyToggle6 As Elegant.Ui.ToggleButton
+    Private WithEvents PileCapToggle As Elegant.Ui.ToggleButton
+    Private WithEvents CapDyyToggle7 As Elegant.Ui.ToggleButton
+    Private WithEvents DrawRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents ViewYInput As Elegant.Ui.NumericUpDown
+    Private WithEvents ViewWidthInput As Elegant.Ui.NumericUpDown
+    Private WithEvents PileCap3DButton As Elegant.Ui.Button
+    Private WithEvents PileCapWizardButton As Elegant.Ui.Button
+    Private WithEvents AddPileToggle As Elegant.Ui.ToggleButton
+    Private WithEvents PileCapDrawToggle As Elegant.Ui.ToggleButton
+    Private WithEvents UsePileAnalysisProfilesCheck As Elegant.Ui.CheckBox
+    Private WithEvents HelicalDisturbanceComboBox As Elegant.Ui.ComboBox
+End Class

@@ -1,0 +1,53 @@
+Partial Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents DeformedMeshToggle As Elegant.Ui.ToggleButton
+    Private WithEvents CapReleaseToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents PrimaryPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents SecondaryPopupMenu As Elegant.Ui.PopupMenu
+    Private WithEvents ResXAxisToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ShowGlobalAxesToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ViewRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents EquipmentCheck As Elegant.Ui.CheckBox
+    Private WithEvents SeismicPanel As Elegant.Ui.Panel
+    Private WithEvents AyNumericUpDown As Elegant.Ui.NumericUpDown
+    Private WithEvents SpacingLabel As Elegant.Ui.Label
+    Private WithEvents UnitsLabel As Elegant.Ui.Label
+    Private WithEvents AzNumericUpDown As Elegant.Ui.NumericUpDown
+    Private WithEvents AxNumericUpDown As Elegant.Ui.NumericUpDown
+    Private WithEvents DampingLabel As Elegant.Ui.Label
+    Private WithEvents DepthLabel As Elegant.Ui.Label
+    Private WithEvents LoadLabel As Elegant.Ui.Label
+    Private WithEvents InfoLabel As Elegant.Ui.Label
+    Private WithEvents CheckUpdatesButton As Elegant.Ui.Button
+    Private WithEvents StrcEurButton2 As Elegant.Ui.Button
+    Private WithEvents AnalysisRibbonGroup2 As Elegant.Ui.RibbonGroup
+    Private WithEvents RiskMethodComboBox As Elegant.Ui.ComboBox
+    Private WithEvents RiskSettingsButton As Elegant.Ui.Button
+    Private WithEvents MenuSplitButton As Elegant.Ui.SplitButton
+    Private WithEvents ExposureNonToggle1 As Elegant.Ui.ToggleButton
+    Private WithEvents ExposureNonToggle2 As Elegant.Ui.ToggleButton
+    Private WithEvents ExposureNonToggle3 As Elegant.Ui.ToggleButton
+    Private WithEvents ExposureNonToggle4 As Elegant.Ui.ToggleButton
+    Private WithEvents ViewDropDown2 As Elegant.Ui.DropDown
+    Private WithEvents CapPileNotVisibleToggle1 As Elegant.Ui.ToggleButton
+    Private WithEvents CapPileNotVisibleToggle2 As Elegant.Ui.ToggleButton
+    Private WithEvents CapPileNotVisibleToggle3 As Elegant.Ui.ToggleButton
+    Private WithEvents CapPileNotVisibleToggle4 As Elegant.Ui.ToggleButton
+    Private WithEvents CapPileNotVisibleToggle5 As Elegant.Ui.ToggleButton
+    Private WithEvents CapPileNotVisibleToggle6 As Elegant.Ui.ToggleButton
+    Private WithEvents FeOriginalMeshToggle As Elegant.Ui.ToggleButton
+    Private WithEvents ShowPileXDirectionToggle As Elegant.Ui.ToggleButton
+    Friend WithEvents MainRibbonTab4 As Elegant.Ui.RibbonTabPage
+    Private WithEvents AnalysisSinglePileToggle As Elegant.Ui.ToggleButton
+    Private WithEvents PileRibbonGroup2 As Elegant.Ui.RibbonGroup
+    Private WithEvents ActionButtonA As Elegant.Ui.Button
+    Private WithEvents ActionRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents EditPiersButton As Elegant.Ui.Button
+    Private WithEvents ActionButtonB As Elegant.Ui.Button
+    Private WithEvents BridgeRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents ActionButtonC As Elegant.Ui.Button
+    Private WithEvents ActionButtonD As Elegant.Ui.Button
+    Private WithEvents ActionButtonE As Elegant.Ui.Button
+    Private WithEvents ResultsRibbonGroup2 As Elegant.Ui.RibbonGroup
+End Class

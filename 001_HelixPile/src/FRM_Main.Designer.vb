@@ -1,0 +1,62 @@
+Partial Public Class FRM_Main
+    Inherits System.Windows.Forms.Form
+
+
+    Friend WithEvents ContextPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents SecondPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents MainTabControl As TabControl
+    Friend WithEvents FirstTabPage As TabPage
+    Friend WithEvents TabPanel As Panel
+    Friend WithEvents SecondTabPage As TabPage
+    Friend WithEvents FirstGroupBox As GroupBox
+    Friend WithEvents SecondGroupBox As GroupBox
+    Friend WithEvents ContentPanel2 As Panel
+    Friend WithEvents ThirdPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents FourthPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents FirstColumnHeader2 As ColumnHeader
+    Friend WithEvents SecondColumnHeader2 As ColumnHeader
+    Friend WithEvents ThirdColumnHeader2 As ColumnHeader
+    Friend WithEvents FifthPopupMenu As Elegant.Ui.PopupMenu
+    Private WithEvents RecentDocuments As Elegant.Ui.RecentDocumentsControl
+    Private WithEvents MainRibbon As Elegant.Ui.Ribbon
+    Private WithEvents HomeRibbonTab As Elegant.Ui.RibbonTabPage
+    Private WithEvents HomeRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents ProjectInfoButton As Elegant.Ui.Button
+    Private WithEvents ProjectRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents MoveModelButton As Elegant.Ui.Button
+    Private WithEvents DesignSectionInfoButton As Elegant.Ui.Button
+    Private WithEvents LanguageRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents LanguagesComboBox As Elegant.Ui.ComboBox
+    Private WithEvents MeasurementUnitsComboBox As Elegant.Ui.ComboBox
+    Private WithEvents UnitsRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents SettingsButton As Elegant.Ui.Button
+    Private WithEvents SecondRibbonTab As Elegant.Ui.RibbonTabPage
+    Private WithEvents SettingsRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents CptSplitButton As Elegant.Ui.SplitButton
+    Private WithEvents CptRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents HelicalButton As Elegant.Ui.Button
+    Private WithEvents HelicalRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents MaterialsSplitButton As Elegant.Ui.SplitButton
+    Private WithEvents ThirdRibbonTab As Elegant.Ui.RibbonTabPage
+    Private WithEvents ThirdRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents BoringBox As Elegant.Ui.ComboBox
+    Private WithEvents BoringsButton As Elegant.Ui.Button
+    Private WithEvents CustomLayersSplitButton As Elegant.Ui.SplitButton
+    Private WithEvents CustomLayersRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents RibbonSeparator As Elegant.Ui.Separator
+    Private WithEvents RibbonPanel As Elegant.Ui.Panel
+    Private WithEvents HeaderLabel As Elegant.Ui.Label
+    Private WithEvents NquTipInput As Elegant.Ui.NumericUpDown
+    Private WithEvents SecondLabel As Elegant.Ui.Label
+    Private WithEvents WallLevelInput As Elegant.Ui.NumericUpDown
+    Private WithEvents WaterOptionsSplitButton As Elegant.Ui.SplitButton
+    Private WithEvents WaterRibbonGroup As Elegant.Ui.RibbonGroup
+    Private WithEvents ButtonGroupMain As Elegant.Ui.ButtonGroup
+    Private WithEvents EditSectionsButton As Elegant.Ui.Button
+    Private WithEvents ViewSectionButton As Elegant.Ui.Button
+    Private WithEvents AddSectionButton As Elegant.Ui.Button
+    Private WithEvents ToolbarButton As Elegant.Ui.Button
+    Private WithEvents MoveUpButton As Elegant.Ui.Button
+    Private WithEvents MoveDownButton As Elegant.Ui.Button
+    Private WithEvents AddBlankDsButton As Elegant.Ui.Button
+End Class

@@ -1,0 +1,155 @@
+Partial Public Class FRM_ModSupport
+    Inherits System.Windows.Forms.Form
+
+    'Required by the Windows Form Designer
+
+    Public GetValues As Boolean = False
+    Dim _modeIndex As Integer = 0
+
+    Dim _isLoaded As Boolean = True
+
+    Public Sub New(ByRef MyCurrentSP As Integer, ByVal MyStage As Integer, ByVal nSectionCur1 As Integer, ByRef ValuesAreChangedB As Boolean)
+
+        ' This call is required by the designer.
+        Elegant.Ui.RibbonLicenser.LicenseKey = RibbonLicense.LicenseKey
+        InitializeComponent()
+        InitFormLocale()
+        ' Add any initialization after the InitializeComponent() call.
+        _pageCount = MyStage
+        _sectionIndex = nSectionCur1
+
+        _sectionIndex = GetMyDSparent(Project3D.DesignSections, _sectionIndex)
+        UpdateMyUnits(Project3D.DesignSections(_sectionIndex).MyUnits)
+        _currentSettings = Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP)
+        _criticalIndex = MyCurrentSP
+        If AppState.LanguageIndex = 1 Then
+            DepthNumericUpDown.LabelText = GR(57961)
+            ChangeTypeComboBox.Items(0) = GR(57955)
+            ChangeTypeComboBox.Items(1) = GR(57956)
+            FirstOptionCheckBox.Text = GR(57824)
+        End If
+        Me.Text = Me.Text & GR(51578) & CStr(MyStage)
+        If Not Project3D.DesignSections(_sectionIndex).UseSprings Then DetailLabel06.Visible = False
+        RfixTextBox.Visible = True : BottomLabel.Visible = True : RfixLabel.Visible = True
+        SpringPanel.Visible = True
+        ProjectInfoLabel.Text = Project3D.GeneralInfo.SectionsUnit & ": " & Project3D.GeneralInfo.MominalTopSectionNumber & GR(57695)
+        Dim myHelixIndex As Integer
+        PileTypeCombo.Items.Clear()
+        For myHelixIndex = 2 To LookupStrings.GetUpperBound(0)
+            PileTypeCombo.Items.Add(LookupStrings(myHelixIndex))
+        Next
+        'Shared walls 
+
+        ElementPanel.Visible = True : AdjustStiffnessCheck.Visible = True
+        UpdateSharedSupList(Project3D.DesignSections(_sectionIndex).MySupports, ExtraComboBox)
+
+        IndexLabel.Text = IndexLabel.Text & GR(57836) & _currentSettings.WallIndex & GR(60331) & _currentSettings.WallIndexEnd
+        If _currentSettings.WallIndex > Project3D.DesignSections(_sectionIndex).GetNumberOfWalls() Then
+            _currentSettings.WallIndex = Project3D.DesignSections(_sectionIndex).GetNumberOfWalls()
+        End If
+        If _currentSettings.WallIndex < 0 Then
+            _currentSettings.WallIndex = 0
+            If Project3D.DesignSections(_sectionIndex).UseRightWall AndAlso (_currentSettings.BaseOffset >= Project3D.DesignSections(_sectionIndex).WallRTs(1).MyWall.X) = True And (_currentSettings.BaseOffset <= Project3D.DesignSections(_sectionIndex).WallRTs(1).MyWall.X + Project3D.DesignSections(_sectionIndex).WallRTs(1).MyWall.W) = True Then
+                _currentSettings.WallIndex = 1
+            End If
+        End If
+        _matIndex = _currentSettings.MatIndex
+        _columnIndex = _currentSettings.MatType
+        _stepValue = Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex).MyWall.Top
+        _bottomLimit = _stepValue - Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex).MyWall.L
+        Try
+            If Project3D.DesignSections(_sectionIndex).Slabs.Count = 0 Then
+            Else
+                _stepValue = System.Math.Max(_stepValue, Project3D.DesignSections(_sectionIndex).Slabs(0).WallElementTopCurrentStage(MyStage, Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex), Project3D.DesignSections(_sectionIndex).Slabs, _currentSettings.WallIndex))
+                _bottomLimit = System.Math.Min(_bottomLimit, Project3D.DesignSections(_sectionIndex).Slabs(0).WallElementBottomCurrentStage(MyStage, Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex), Project3D.DesignSections(_sectionIndex).Slabs, _currentSettings.WallIndex))
+            End If
+
+
+        Catch ex As Exception
+
+        End Try
+        Try
+
+            CorrelationPicker.YAxisTitle = CorrelationPicker.YAxisTitle & " (" & Project3D.GeneralInfo.SectionsUnit & GR(57862)
+            CorrelationPicker.XAxisTitle = CorrelationPicker.XAxisTitle & " (" & Project3D.GeneralInfo.HorizontalUnit & GR(57862)
+            CorrelationPicker.showPanel(False)
+
+            ModGrid.Enabled = False
+            If Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Type = 3 And Project3D.DesignSections(_sectionIndex).Stages(MyStage).IsCalculated And Project3D.DesignSections(_sectionIndex).IsCalculated Then
+                CorrelationPicker.Visible = True
+                CorrelationPicker.Enabled = True
+                DetailLabel07.Visible = False
+                UpdateMomentEnv(Project3D.Slabs(Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Index), Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Index,
+                                Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).AxialForces, Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).MomentsPrimary, Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Spacing, Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).FS_ULT(MyStage))
+            Else
+                DetailLabel07.Visible = True
+                CorrelationPicker.Enabled = False
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        UpdateHeelBlocks(Project3D.DesignSections(_sectionIndex))
+
+
+        UpdateSupportForm(_currentSettings, MyStage)
+        UpdateResults(Project3D.DesignSections(nSectionCur1).MySupports(MyCurrentSP), MyStage)
+
+        _modeIndex = _currentSettings.Index
+        DisableNotApplicableItemsForTwoWalls(_currentSettings.Type, _currentSettings)
+        _matIndex = _currentSettings.MatIndex : _columnIndex = _currentSettings.MatType
+
+        If AppState.LanguageIndex = 1 Then
+            ConfirmButton.Text = GR(59999)
+            CloseButton.Text = GR(60940)
+            PrimaryMenuItem.Text = GR(63407)
+            Right0DegAltMenuItem.Text = GR(60027)
+        End If
+
+        If Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex).MyWall.UseRT_Wall Then
+            RtWallBox.Enabled = True
+        End If
+        If _currentSettings.Type = 3 AndAlso Project3D.DesignSections(_sectionIndex).ConcCodeIndex > 1 Then ConcreteCodeLabel.Visible = True
+        ChangeTypeCheckBox.Checked = True
+        ChangeTypeCheckBox.Checked = False
+        If AppState.LanguageIndex = 1 Then
+            ChangeTypeCheckBox.Text = GR(60210)
+        End If
+        ShowDialog()
+        ValuesAreChangedB = False
+
+        If GetValues = True Then
+            ValuesAreChangedB = True
+            GetSupport(Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP), MyStage)
+
+            Recheck_SupportLengths(Project3D.DesignSections(_sectionIndex).MySupports, Project3D.DesignSections(_sectionIndex).WallRTs(0).Stages, Project3D.DesignSections(_sectionIndex).ProjectInfo, Project3D.DesignSections(_sectionIndex), Project3D)
+            If Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).WallIndex < 0 Then Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).WallIndex = _currentSettings.WallIndex
+
+            Try
+                If Project3D.DesignSections(_sectionIndex).MySlideStabilities.Count = 0 Then
+                Else
+                    For mySSI As Integer = 0 To Project3D.DesignSections(_sectionIndex).MySlideStabilities.Count - 1
+                        If Project3D.DesignSections(_sectionIndex).MySlideStabilities(mySSI).Supportindex = MyCurrentSP Then
+                            Project3D.DesignSections(_sectionIndex).MySlideStabilities(mySSI).PassSupportCoordinates(Project3D.DesignSections(_sectionIndex), MyStage, Project3D.Center3DX, mySSI, Project3D.Mintiken, Project3D.Maxtiken, Project3D)
+                        End If
+                    Next
+                End If
+            Catch ex As Exception
+
+            End Try
+            Try
+                Dim tempDbl As Double = DepthNumericUpDown.Value
+                Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).MomentEffective = tempDbl
+            Catch ex As Exception
+
+            End Try
+
+
+            If Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).SupportIsSteep Then Project3D.DesignSections(_sectionIndex).AdjustForSteepSupportWithAsk()
+            ExamineAllLinks(_sectionIndex, Project3D.DesignSections)
+        End If
+
+        MyBase.Dispose()
+    End Sub
+
+End Class

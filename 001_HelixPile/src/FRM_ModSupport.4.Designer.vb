@@ -1,0 +1,4 @@
+Partial Class FRM_ModSupport
+    Inherits System.Windows.Forms.Form
+
+End Class

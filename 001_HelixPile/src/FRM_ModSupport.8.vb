@@ -1,0 +1,32 @@
+Partial Public Class FRM_ModSupport
+    Inherits System.Windows.Forms.Form
+
+    'Erforderlich für den Windows Form-Designer
+
+    Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
+        If AppState.IsCalculated Then
+            Dim Msg As String = "Support modification is not possible after analysis."
+            Msg = Msg & vbCr & vbCr
+
+            Dim Title As String = AppState.AppTitle & " already analyzed"
+            If AppState.StageCount = 0 Then
+                Title = AppState.AppTitle & " already analyzed"
+                Msg = "All support groups are affected after analysis."
+                Msg = Msg & vbCr & vbCr
+            End If
+            Dim Style = MsgBoxStyle.OkCancel Or MsgBoxStyle.Exclamation
+            Dim Response = MsgBox(Msg, Style, Title)
+            If Response = vbOK Then
+                GetValues = False
+            End If
+        Else
+            GetValues = True
+
+        End If
+        Me.Hide()
+    End Sub
+
+    Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles BTNCancel.Click
+        Me.Hide()
+    End Sub
+End Class

@@ -1,0 +1,3 @@
+Public Class FRM_NonHelicalSections
+
+End Class

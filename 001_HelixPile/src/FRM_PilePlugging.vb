@@ -1,0 +1,93 @@
+Public Class FRM_PilePlugging
+
+    Public GetVals As Boolean = False
+
+    Friend Sub New(ByRef DSnumb As Integer, ByRef stage As Integer)
+
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+        Dim parentDS = GetMyDSparent(ModelInfo.Project3D.DesignSections, DSnumb)
+
+
+        updateFRM(ModelInfo.DesignSections(parentDS).Stages(stage).d)
+        Me.ShowDialog()
+
+        'GetData
+        If Me.GetVals Then
+
+            GetForm(ModelInfo.DesignSections(parentDS).Stages(stage).d)
+
+            'APPLY to ALL Stages
+            If ApplyToAllStagesCheckBox.Checked Then
+                For staNO = 0 To ModelInfo.DesignSections(parentDS).Stages.Count - 1
+                    GetForm(ModelInfo.DesignSections(parentDS).Stages(staNO).d)
+                Next
+                ResetCalculatedDesignSection(ModelInfo.DesignSections(parentDS), False)
+                ExamineAllLinks(parentDS, ModelInfo.DesignSections)
+            End If
+            'APPLY to All Design Sections
+            If ApplyToAllSectionsCheckBox.Checked Then
+                For ip = 0 To ModelInfo.DesignSections.GetUpperBound(0)
+                    For staNO = 0 To ModelInfo.DesignSections(ip).Stages.Count - 1
+                        GetForm(ModelInfo.DesignSections(ip).Stages(staNO).d)
+                    Next
+                    ResetCalculatedDesignSection(ModelInfo.DesignSections(ip), False)
+                Next
+            End If
+        End If
+    End Sub
+
+#Region "BUTTONS"
+
+    Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles OkButton.Click
+        'save
+        Me.GetVals = True
+        Me.Hide()
+    End Sub
+
+    Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
+        'do nothing on soil CSL
+        Me.Hide()
+    End Sub
+
+    Private Sub CBX_PlugDepth_SelectedIndexChanged(sender As Object, e As EventArgs) Handles DepthModeComboBox.SelectedIndexChanged
+
+        Select Case DepthModeComboBox.SelectedIndex
+
+            Case 0
+                UserDepthPanel.Visible = False
+
+            Case 1
+                UserDepthPanel.Visible = True
+
+        End Select
+    End Sub
+
+#End Region
+
+#Region "FORM"
+
+    Private Sub updateFRM(ByRef stage As Stage.ExposureClassHelper)
+
+        AnalysisMethodComboBox.SelectedIndex = stage.PlugAnalysisMethod 'initialized to Pile Axis
+        DepthModeComboBox.SelectedIndex = stage.PlugDepthMode
+        UserDepthTextBox.Text = stage.PlugDepthUser
+        KFactorTextBox.Text = stage.PlugKfactor
+        DepthUnitLabel.Text = ModelInfo.GeneralInfo.LengthUnit_Short
+
+    End Sub
+
+    Private Sub GetForm(ByRef stage As Stage.ExposureClassHelper)
+
+        stage.PlugAnalysisMethod = AnalysisMethodComboBox.SelectedIndex
+        stage.PlugDepthMode = DepthModeComboBox.SelectedIndex 'initialized to Pile Axis
+        stage.PlugDepthUser = UserDepthTextBox.Text
+        stage.PlugKfactor = KFactorTextBox.Text
+
+    End Sub
+
+#End Region
+
+End Class

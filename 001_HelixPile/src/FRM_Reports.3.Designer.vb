@@ -1,0 +1,53 @@
+Partial Class FRM_Reports
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents FirstReportButton As Elegant.Ui.Button
+    Friend WithEvents SecondReportButton As Elegant.Ui.Button
+    Friend WithEvents ThirdReportButton As Elegant.Ui.Button
+    Friend WithEvents ReportDropDown As Elegant.Ui.DropDown
+    Friend WithEvents ReportPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents FourthReportButton As Elegant.Ui.Button
+    Friend WithEvents FifthReportButton As Elegant.Ui.Button
+    Friend WithEvents SixthReportButton As Elegant.Ui.Button
+    Friend WithEvents SecondDropDown As Elegant.Ui.DropDown
+    Friend WithEvents SecondPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents SeventhReportButton As Elegant.Ui.Button
+    Friend WithEvents ReportSplitButton As Elegant.Ui.SplitButton
+    Friend WithEvents SplitButtonPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents ThirdDropDown As Elegant.Ui.DropDown
+    Friend WithEvents ThirdPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents EighthReportButton As Elegant.Ui.Button
+    Friend WithEvents NinthReportButton As Elegant.Ui.Button
+    Friend WithEvents TenthReportButton As Elegant.Ui.Button
+    Friend WithEvents EleventhReportButton As Elegant.Ui.Button
+    Friend WithEvents TwelfthReportButton As Elegant.Ui.Button
+    Friend WithEvents FourthDropDown As Elegant.Ui.DropDown
+    Friend WithEvents FourthPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents ThirteenthReportButton As Elegant.Ui.Button
+    Friend WithEvents FourteenthReportButton As Elegant.Ui.Button
+    Friend WithEvents FifteenthReportButton As Elegant.Ui.Button
+    Friend WithEvents FifthDropDown As Elegant.Ui.DropDown
+    Friend WithEvents FifthPopupMenu As Elegant.Ui.PopupMenu
+    Friend WithEvents SixteenthReportButton As Elegant.Ui.Button
+    Friend WithEvents SeventeenthReportButton As Elegant.Ui.Button
+    Friend WithEvents EighteenthReportButton As Elegant.Ui.Button
+    Friend WithEvents OptionsGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents LogoPathBox As Elegant.Ui.TextBox
+    Friend WithEvents ReportLabel As Elegant.Ui.Label
+    Friend WithEvents BrowseLogoButton As Elegant.Ui.Button
+    Friend WithEvents SecondReportLabel As Elegant.Ui.Label
+    Friend WithEvents DetailsGroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents WallDetailsCheckBox As Elegant.Ui.CheckBox
+    Friend WithEvents ColumnDetailsCheckBox As Elegant.Ui.CheckBox
+    Friend WithEvents FloorDetailsCheckBox As Elegant.Ui.CheckBox
+    Friend WithEvents FootingDetailsCheckBox As Elegant.Ui.CheckBox
+    Friend WithEvents SecondWallDetailsCheckBox As Elegant.Ui.CheckBox
+    Friend WithEvents SelectNotButton As Elegant.Ui.Button
+    Friend WithEvents SelectAllButton As Elegant.Ui.Button
+    Public WithEvents imgReportLogo As System.Windows.Forms.PictureBox
+    Friend WithEvents EraseButton As Elegant.Ui.Button
+    Friend WithEvents SelectNotVisibleButton As Elegant.Ui.Button
+    Friend WithEvents SelectAllVisibleButton As Elegant.Ui.Button
+    Friend WithEvents NineteenthReportButton As Elegant.Ui.Button
+    Friend WithEvents TwentiethReportButton As Elegant.Ui.Button
+End Class

@@ -1,0 +1,4 @@
+Partial Class FRM_SoilCodeSummary
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,4 @@
+Partial Public Class FRM_Tiebacks
+    Inherits Form
+
+End Class

@@ -1,0 +1,62 @@
+Imports CountryLookup
+
+Public Class FRM_TipResponseFactors
+    Public getVALS As Boolean
+    Friend Sub New(ByRef DSnumber As Integer, ByRef Stagenumber As Integer)
+
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        Dim DSindex As Integer = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, DSnumber)
+
+        updateFRM(Project3D.DesignSections(DSindex).Stages(Stagenumber).GeneralInfo)
+
+
+        Me.ShowDialog()
+
+        If getVALS Then
+            If AllStagesCheckBox.Checked Then
+                For Each St As StageSettings In Project3D.DesignSections(DSindex).Stages
+                    getFRM(St.GeneralInfo)
+                Next
+            Else
+                getFRM(Project3D.DesignSections(DSindex).Stages(Stagenumber).GeneralInfo)
+            End If
+            If AllSectionsCheckBox.Checked Then
+                For Each DS As DesignSection In Project3D.DesignSections
+                    For Each St As StageSettings In DS.Stages
+                        getFRM(St.GeneralInfo)
+                    Next
+                Next
+            End If
+        End If
+    End Sub
+
+    Private Sub updateFRM(ByRef myFRM As PileAnalysisSettings)
+        ConsiderFactorsCheckBox.Checked = myFRM.ConsiderCustomTipResponse
+        BaseResistanceTextBox.Text = myFRM.mTipBaseResistance
+        ElasticResponseTextBox.Text = myFRM.mTipElasticResponse
+    End Sub
+
+    Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles OkButton.Click
+        getVALS = True
+        Me.Hide()
+
+
+    End Sub
+
+    Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
+        Me.Hide()
+    End Sub
+
+    Private Sub getFRM(ByRef myFRM As PileAnalysisSettings)
+        myFRM.ConsiderCustomTipResponse = ConsiderFactorsCheckBox.Checked
+        Double.TryParse(BaseResistanceTextBox.Text, myFRM.mTipBaseResistance)
+        Double.TryParse(ElasticResponseTextBox.Text, myFRM.mTipElasticResponse)
+
+    End Sub
+
+    Private Sub CHK_ConsiderFactors_CheckedChanged(sender As Object, e As EventArgs) Handles ConsiderFactorsCheckBox.CheckedChanged
+        FactorsPanel.Visible = ConsiderFactorsCheckBox.Checked
+    End Sub
+End Class

@@ -1,0 +1,24 @@
+Public Class FRM_TorqueTable
+
+    Public Sub New(ByVal nDES As Integer)
+
+
+        ' Dieser Aufruf ist für den Designer erforderlich.
+        InitializeComponent()
+
+        Dim strTable(,) As String
+        If DesignSections(nDES).IsCalculated Then
+            If DesignSections(nDES).u(1).b.bt Then
+                Call DesignSections(nDES).u(1).b.GenerateTorqueInstallationTable(strTable)
+                GenerateGridFromString(TorqueGrid, strTable, False, False)
+            End If
+        End If
+
+        Me.ShowDialog()
+
+    End Sub
+
+    Private Sub CopyTableToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CopyTableMenuItem.Click
+        CopyDataGridToClipBoard(TorqueGrid)
+    End Sub
+End Class

@@ -1,0 +1,75 @@
+Public Class FRM_UpliftConeMethods
+
+    Friend Sub New(ByRef DS As DesignSection, ByRef StageNum As Integer, ByRef index As Integer)
+
+        ' This call is required by the designer.
+        InitializeComponent()
+        ' Add any initialization after the InitializeComponent() call.
+        UpdateFRM(DS.Stages(StageNum).UpliftCone)
+        ShowDialog()
+
+        If GetVals Then
+            GetFRM(DS.Stages(StageNum).UpliftCone)
+            If ApplyToSectionsCheckBox.Checked And ModelInfo.DesignSections().GetUpperBound(0) <> 0 Then
+
+                For i = 0 To ModelInfo.DesignSections().GetUpperBound(0)
+                    If i <> index Then
+                        Dim StgNum = StageNum
+                        StgNum = Math.Min(StgNum, ModelInfo.DesignSections(i).GetNumberOfStages())
+                        GetFRM(ModelInfo.DesignSections(i).Stages(StgNum).UpliftCone)
+                    End If
+                Next
+            End If
+        End If
+    End Sub
+
+    Private Sub GetFRMDS(ByRef DS As DesignSection, ByRef StageIndex As Integer)
+        If ApplyToAllCheckBox.Checked Then
+            For i = 0 To DS.GetNumberOfStages()
+                GetFRM(DS.Stages(i).UpliftCone)
+            Next
+        Else
+            GetFRM(DS.Stages(StageIndex).UpliftCone)
+        End If
+        ResetCalculatedDesignSection(DS, False)
+
+    End Sub
+    Private Sub UpdateFRM(ByRef LIC As ExposureClassHelper)
+        MethodComboBox.SelectedIndex = LIC.UpliftConeMethod + 1
+        DiameterMethodComboBox.SelectedIndex = LIC.UpliftDiameterMethod
+        DiameterLimitTextBox.Text = LIC.UpliftDiameterLimit
+    End Sub
+    Private Sub GetFRM(ByRef LIC As ExposureClassHelper)
+        LIC.UpliftConeMethod = MethodComboBox.SelectedIndex - 1
+        LIC.UpliftDiameterMethod = DiameterMethodComboBox.SelectedIndex
+        LIC.UpliftDiameterLimit = CDbl(DiameterLimitTextBox.Text)
+    End Sub
+
+
+    Private Sub CBX_LIMIT_SelectedIndexChanged(a As Object, b As EventArgs) Handles DiameterMethodComboBox.SelectedIndexChanged
+        If DiameterMethodComboBox.SelectedIndex > 0 Then
+            LimitPanel.Visible = False
+        Else
+            LimitPanel.Visible = True
+        End If
+    End Sub
+
+    Private Sub CBX_METHOD_SelectedIndexChanged(a As Object, b As EventArgs) Handles MethodComboBox.SelectedIndexChanged
+        If MethodComboBox.SelectedIndex > 0 Then
+            MethodPanel.Visible = False
+        Else
+            MethodPanel.Visible = True
+        End If
+    End Sub
+
+    Private Sub BTNOk_Click(a As Object, b As EventArgs) Handles OkButton.Click
+        GetVals = True
+        Me.Hide()
+    End Sub
+    Private Sub BTNCancel_Click(a As Object, b As EventArgs) Handles CancelButton.Click
+
+        Me.Hide()
+    End Sub
+
+    Public GetVals As Boolean
+End Class

@@ -1,0 +1,4 @@
+Partial Class FRM_UserLoadComb
+    Inherits System.Windows.Forms.Form
+
+End Class

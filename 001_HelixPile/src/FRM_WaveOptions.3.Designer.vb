@@ -1,0 +1,4 @@
+Partial Class FRM_WaveOptions
+    Inherits System.Windows.Forms.Form
+
+End Class

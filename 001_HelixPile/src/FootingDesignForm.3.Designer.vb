@@ -1,0 +1,57 @@
+Partial Class FootingDesignForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents AreaLoadsGrid As System.Windows.Forms.DataGridView
+    Friend WithEvents AreaLoadsTextColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents AreaLoadsButtonColumn As System.Windows.Forms.DataGridViewButtonColumn
+    Friend WithEvents AreaLoadsGroup As GroupBox
+    Friend WithEvents AreaLoadsButton As Elegant.Ui.Button
+    Friend WithEvents AreaLoadsTab As TabPage
+    Friend WithEvents LinearLoadsGrid As DataGridView
+    Friend WithEvents LinearLoadsTextColumn As DataGridViewTextBoxColumn
+    Friend WithEvents LinearLoadsButtonColumn As DataGridViewButtonColumn
+    Friend WithEvents LinearLoadsGroup As GroupBox
+    Friend WithEvents AddLinearLoadButton As Elegant.Ui.Button
+    Friend WithEvents LinearLoadsTab As TabPage
+    Friend WithEvents SpringsGrid As DataGridView
+    Friend WithEvents SpringsTextColumn As DataGridViewTextBoxColumn
+    Friend WithEvents SpringsButtonColumn As DataGridViewButtonColumn
+    Friend WithEvents SpringsGroup As GroupBox
+    Friend WithEvents AddSpringButton As Elegant.Ui.Button
+    Friend WithEvents SpringsTab As TabPage
+    Friend WithEvents CorrelationPicker As correlationControl.CorrelationValuePicker
+    Friend WithEvents PlainDataGrid As DataGridView
+    Friend WithEvents ShapeRectToggle1 As Elegant.Ui.ToggleButton
+    Friend WithEvents ShapeRectToggle2 As Elegant.Ui.ToggleButton
+    Friend WithEvents ShapeRectToggle3 As Elegant.Ui.ToggleButton
+    Friend WithEvents ShapeRectToggle4 As Elegant.Ui.ToggleButton
+    Friend WithEvents ShapeRectToggle5 As Elegant.Ui.ToggleButton
+    Friend WithEvents ShapeRectToggle6 As Elegant.Ui.ToggleButton
+    Friend WithEvents ValueTextColumn As DataGridViewTextBoxColumn
+    Friend WithEvents DescriptionTextColumn As DataGridViewTextBoxColumn
+    Friend WithEvents SelectionComboBox As ComboBox
+    Friend WithEvents ImportPilesButton As Elegant.Ui.Button
+    Friend WithEvents ImportPointLoadsButton As Elegant.Ui.Button
+    Private WithEvents ActionButton As Elegant.Ui.Button
+    Friend WithEvents ExtraTab As TabPage
+    Friend WithEvents RegenReinforcementButton As Elegant.Ui.Button
+    Friend WithEvents PilesGroup As GroupBox
+    Friend WithEvents InputPanel As Panel
+    Friend WithEvents CaptionLabel As Label
+    Friend WithEvents UnitLabel As Label
+    Friend WithEvents RTopComboBox As ComboBox
+    Friend WithEvents RTopTextBox As TextBox
+    Friend WithEvents RTopLabel As Label
+    Friend WithEvents RBottomLabel As Label
+    Friend WithEvents CTopTextBox As TextBox
+    Friend WithEvents CTopLabel As Label
+    Friend WithEvents CBottomLabel As Label
+    Friend WithEvents ValuesPanel As Panel
+    Friend WithEvents BottomXSpaceBox As TextBox
+    Friend WithEvents RBottomTitleLabel As Label
+    Friend WithEvents RBottomUnitLabel As Label
+    Friend WithEvents BottomXCoverBox As TextBox
+    Friend WithEvents CBottomTitleLabel As Label
+    Friend WithEvents BottomXLabel As Label
+    Friend WithEvents ExtraLabel As Label
+End Class

@@ -1,0 +1,118 @@
+#Region "Imports"
+
+
+Imports GMap.NET
+Imports GMap.NET.WindowsForms
+Imports GMap.NET.WindowsForms.Markers
+
+Imports ZedGraph
+Imports DevExpress.Utils
+
+
+#End Region
+
+Partial Public Class FormMainNew
+    Inherits UserControl
+
+#Region "Declarations"
+    Dim AnchorPoint As Point
+    Public nSectionCur As Integer ' the project section currently displayed
+
+    ' buffered Grafic Context and Grafics
+    Dim GraphicsContext As BufferedGraphicsContext
+    Dim DetectionOffsetX As Double
+    Dim DetectionOffsetY As Double
+    Dim FrameBuffer As BufferedGraphics
+    Dim SelectedStageIndex As Integer
+#End Region
+
+#Region "XYZ Menu"
+#End Region
+
+    Private Sub Form_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles MyBase.Paint
+        If AppState.ShowExpertOptions Then
+            CachedStageIndex = -1
+            AppState.ShowExpertOptions = NumericConstants.GetInt2(1) <> 0
+        End If
+
+        DrawRoutines123()
+
+    End Sub
+
+    Private Sub Form_validated(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Validated
+
+    End Sub
+
+    Private Sub Form_Invalidate(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Invalidated
+        If AppState.ShowExpertOptions Then
+            CachedStageIndex = -1
+            AppState.ShowExpertOptions = NumericConstants.GetInt2(1) <> 0
+        End If
+    End Sub
+
+    Rem ==================================== DRAW =========================================
+    Private Sub DrawRoutines123()
+
+        GraphicsContext = BufferedGraphicsManager.Current
+        FrameBuffer = GraphicsContext.Allocate(Me.CreateGraphics(),
+                               Me.DisplayRectangle)
+
+        Dim g As Graphics = FrameBuffer.Graphics
+
+        g.Clear(Color.White)
+        ' Stays False if the outer Try fails, so the command box is still realigned after a
+        ' failed draw.
+        Dim layoutSkipped As Boolean = False
+        Try
+            ' With PrimaryFlag set, only the white clear is rendered and the command box is
+            ' left where it is.
+            If SummaryTableBuilder.PrimaryFlag Then
+                layoutSkipped = True
+            Else
+
+                ' Tabs are rebuilt only when the stage count differs from the tab count. The
+                ' current stage is read first so the selection can be restored after the
+                ' rebuild.
+                If CountryLookup.Project3D.DesignSections(nSectionCur).Stages().Count - NumericConstants.GetInt2(0) <> SectionTabs.TabPages.Count - NumericConstants.GetInt2(0) Then
+                    Dim t1 = CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage
+                    Update_TBstages(CountryLookup.Project3D.DesignSections(nSectionCur), SectionTabs)
+                    SectionTabs.SelectedIndex = t1
+                    ' The drawing area is the form size less HitIndex across and HitColumn
+                    ' plus BottomMargin down, e.g. Width 800 with HitIndex 100 gives 700.
+                    DrawProject(g, CInt(Me.Width - HitIndex), CInt(Me.Height - HitColumn - BottomMargin), nSectionCur)
+                    Me.Text = CountryLookup.Project3D.DesignSections(nSectionCur).Name
+                    MainToolBar.Top = CInt(Me.Height - NumericConstants.GetInt2(306))
+                Else
+                    DrawProject(g, CInt(Me.Width - HitIndex), CInt(Me.Height - HitColumn - BottomMargin), nSectionCur)
+                    Me.Text = CountryLookup.Project3D.DesignSections(nSectionCur).Name
+                End If
+
+                ' A detection-path error is shown in a message box but does not stop the track
+                ' drawing or the Render.
+                Try
+                    UpdateMyDetectionPaths(HitIndex, HitColumn, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, FrameBuffer.Graphics, DetectionScaleX, DetectionOffsetX, DetectionOffsetY, AppState.LabelFont2, AppState.DefaultStyle, DetectionScale)
+                Catch ex As Exception
+                    MsgBox(ex.ToString(), CType(NumericConstants.GetInt2(1), MsgBoxStyle))
+                End Try
+
+                ' Track errors are dropped so the rest of the frame still renders.
+                Try
+                    PileResultDrawing.PileResultTracks_DetectDraw(g, CountryLookup.Project3D.DesignSections(nSectionCur), CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, AnchorPoint.X, AnchorPoint.Y)
+                Catch ex As Exception
+                End Try
+
+                CountryLookup.Project3D.DesignSections(nSectionCur).IsConstrained = NumericConstants.GetInt2(1) <> 0
+
+            End If
+
+        Catch
+        End Try
+        ' Top is set only when it differs, so an aligned box is not moved again on every
+        ' paint.
+        If Not layoutSkipped AndAlso CommandInput.Top <> StatusBar.Top + NumericConstants.GetInt2(2) Then
+            CommandInput.Top = StatusBar.Top + NumericConstants.GetInt2(2)
+        End If
+        FrameBuffer.Render()
+    End Sub
+
+End Class

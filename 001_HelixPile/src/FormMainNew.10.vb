@@ -1,0 +1,403 @@
+Partial Public Class FormMainNew
+    Inherits System.Windows.Forms.UserControl
+    Dim SelectedSupportIndex As Integer
+    Dim SelectedSurchargeIndex As Integer
+
+    Public Sub DetectMouseIsOver_ToolTip()
+        Dim HasToolTip As Boolean
+        Dim strToolTipAxialCapacity As String = ""
+        Dim si As Integer
+        Dim myStage As Integer
+        Dim mySectionParent As Integer  'needed because no Support exist on this Settlement Section
+        Dim DSFpendingID As Integer  'CutSection Pending Footing Index
+        DSFpendingID = nSectionCur
+        myStage = Project3D.DesignSections(nSectionCur).MDSstage
+        mySectionParent = GetMyDSparent(Project3D.DesignSections, DSFpendingID)
+        If mySectionParent < 0 Then
+            mySectionParent = nSectionCur
+        End If
+        If Project3D.DesignSections(nSectionCur).IsCalculated Then
+            mySectionParent = nSectionCur
+        End If
+        Dim showStagedFooting As Boolean = False
+        '-------------detect if mouse pointer is over an StagePoint
+        si = DetectStagePointL(Project3D.DesignSections(mySectionParent).Stages(myStage), MouseX, MouseY, Project3D.DesignSections(mySectionParent))
+        If si >= 0 Then
+            strToolTipAxialCapacity = "StagePoint: " & si
+        Else '---------------detect if mouse pointer is over a support
+            If Project3D.DesignSections(mySectionParent).DeepFNDanalysisMode = 0 Then
+                If Project3D.DesignSections(mySectionParent).Stages(myStage).IsCalculated Then
+                    si = DetectSupport(Project3D.DesignSections(mySectionParent), Project3D.DesignSections(nSectionCur).DrawScale, MouseX, MouseY)
+                    If si >= 0 Then
+                        HasToolTip = 1
+                        strToolTipAxialCapacity = "Boring no: " & si & ControlChars.NewLine & strToolTipAxialCapacity
+                        If Project3D.DesignSections(mySectionParent).Borings(si).IsActive(myStage) Then
+                            Try
+                                strToolTipAxialCapacity &= "Axial Load: " & Math.Round(Project3D.DesignSections(mySectionParent).Borings(si).Results.Fx(myStage), 1) & GeneralInfo.DefaultLoadUnit & ControlChars.NewLine
+                                strToolTipAxialCapacity &= "Axial Capacity: " & Math.Round(Project3D.DesignSections(mySectionParent).Borings(si).Results.PallGEO(myStage), 1) & GeneralInfo.DefaultLoadUnit & "   /   " & Math.Round(Project3D.DesignSections(mySectionParent).Borings(si).Results.PallSTR(myStage), 1) & GeneralInfo.DefaultLoadUnit & ControlChars.NewLine
+                                strToolTipAxialCapacity &= "Stress Ratio: " & Math.Round(Project3D.DesignSections(mySectionParent).Borings(si).Results.StressCheck(myStage), 2)
+                            Catch ex As Exception
+                            End Try
+                        Else
+                            strToolTipAxialCapacity &= "Boring not active" & ControlChars.NewLine
+                        End If
+                        If ShowContextMenu Then
+                            SelectedSupportIndex = si
+                            ItemMenu.Show(Me, AnchorPoint)
+                        End If
+                        If HelicalPending And HelicalEnabled Then
+                            Dim frm As New FRM_HelicalPileSupport(si, myStage, nSectionCur, showStagedFooting)
+                            HelicalPending = False
+                        End If
+                    End If
+                Else
+                    '---------------detect if mouse pointer is over a support
+                    si = DetectSupport(Project3D.DesignSections(mySectionParent), Project3D.DesignSections(nSectionCur).DrawScale, MouseX, MouseY)
+                    If HelicalPending And HelicalEnabled Then
+                        Dim frm As New FRM_HelicalPileSupport(si, myStage, nSectionCur, showStagedFooting)
+                        HelicalPending = False
+                    End If
+                End If
+            ElseIf Project3D.DesignSections(mySectionParent).DeepFNDanalysisMode = 1 Then
+                '---------------------be sure mouse pointer is not over a PileCap argument
+                si = DetectPileCapPixel(Project3D.DesignSections(mySectionParent).Footings, AnchorPoint.X, AnchorPoint.Y, showStagedFooting)
+                If si >= 0 Then
+                    strToolTipAxialCapacity = "PileCap no: " & si & "; Footing name: " & Project3D.DesignSections(mySectionParent).Footings(si).Name
+                    HasToolTip = 1
+                End If
+                Try
+                    Dim PilePC As Integer = -1
+                    PilePC = DetectPileCapandFootingPilePixel(Project3D.DesignSections(mySectionParent).Footings, AnchorPoint.X, AnchorPoint.Y, showStagedFooting, si)
+                    If PilePC >= 0 And si >= 0 Then
+                        strToolTipAxialCapacity = "Footing name: " & Project3D.DesignSections(mySectionParent).Footings(PilePC).Name & "; Boring name: " & Project3D.DesignSections(mySectionParent).Footings(PilePC).Piles(si).Renderer.Pile.Name
+                        HasToolTip = 1
+                    End If
+                Catch ex As Exception
+                End Try
+            End If
+        End If
+        If HasToolTip Then
+            Try
+                HintToolTip.SetToolTip(Me, strToolTipAxialCapacity)
+                HintToolTip.Show(strToolTipAxialCapacity, Me, AnchorPoint.X, AnchorPoint.Y + NumericConstants.GetInt(76), NumericConstants.GetInt(3809))
+                HintToolTip.Active = True
+            Catch ex As Exception
+            End Try
+        Else
+            Try
+                HintToolTip.SetToolTip(Me, "")
+                HintToolTip.Hide(Me)
+            Catch ex As Exception
+            End Try
+        End If
+    End Sub
+    '***************************************
+    'Menu Item Squares
+    '***********************************
+    Private Sub ActivateSupport_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateSupport.Click
+        '---------------------------------------------cSupport, activate for this stage
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
+        AppState.IsCalculated = False
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        b_EsistonoMenu = True
+        b_EsistonoMenuFiles = True
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    '***********************************
+    ' Menu Item Squares
+    '***********************************
+    Private Sub DeactivateSupport_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateSupport.Click
+        '---------------------------------------------cSupport, deactivate for this stage
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
+        AppState.IsCalculated = False
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        b_EsistonoMenu = True
+        b_EsistonoMenuFiles = True
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    Private Sub ActivateFromStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateFromStage.Click
+        '---------------------------------------------cSupport, activate for all stages >= this stage
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
+        AppState.IsCalculated = False
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        b_EsistonoMenu = True
+        b_EsistonoMenuFiles = True
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    Private Sub DeactivateFromStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateFromStage.Click
+        '---------------------------------------------cSupport, deactivate for all stages >= this stage
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
+        AppState.IsCalculated = False
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        b_EsistonoMenu = True
+        b_EsistonoMenuFiles = True
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    '***************************************
+    Private Sub ActivateBeforeStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateBeforeStage.Click
+        '---------------------------------------------cSupport, activate for all stages <= this stage
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
+        AppState.IsCalculated = False
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        b_EsistonoMenu = True
+        b_EsistonoMenuFiles = True
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    Private Sub DeactivateBeforeStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateBeforeStage.Click
+        '---------------------------------------------cSupport, deactivate for all stages <= this stage
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, 0, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        b_EsistonoMenu = True
+        b_EsistonoMenuFiles = True
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    '***************************************
+    Private Sub ActivateAllStages_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateAllStages.Click
+        '---------------------------------------------cSupport, Activate All Stages
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+            Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
+            AppState.IsCalculated = False
+            ExamineAllLinks(oMySection, Project3D.DesignSections)
+        End If
+        b_EsistonoMenu = True
+        b_EsistonoMenuFiles = True
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    Private Sub DeactivateAllStages_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateAllStages.Click
+        '--------------------------------------------cSupport, Deactivate All Stages
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+            Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, 0, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
+            AppState.IsCalculated = False
+            ExamineAllLinks(oMySection, Project3D.DesignSections)
+        End If
+        b_EsistonoMenu = True
+        b_EsistonoMenuFiles = True
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    '***********************************
+    Sub EditSupport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles EditSupport.Click
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim showStagedFooting As Boolean
+        Try
+            Dim frm As New FRM_HelicalPileSupport(SelectedSupportIndex, Project3D.DesignSections(nSectionCur).MDSstage, nSectionCur, showStagedFooting)
+        Catch ex As System.Exception
+            MsgBox(ex.ToString, , "Mouse Move Error")
+        End Try
+        b_EsistonoMenu = True
+        b_EsistonoMenuFiles = True
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    '***********************************
+    'Menu Item Squares
+    '***********************************
+    Private Sub EditBoring_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles EditBoring.Click
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim myform As New LayerData(Project3D.DesignSections(oMySection).BoringIndex, oMySection, True, True)
+        Try
+            myform.Left = CInt(AnchorPoint.X - myform.Width / NumericConstants.GetDouble(11))
+            myform.Top = CInt(AnchorPoint.Y - myform.Height / NumericConstants.GetDouble(11))
+            myform.ShowDialog()
+            myform.Dispose()
+        Catch ex As Exception
+        End Try
+        b_EsistonoMenu = True
+        MenuRedrawMode = 1
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+#Region "Surcharge Click Menu Item"
+    '***************************************
+    'Menu Item Squares
+    '***************************************
+    Private Sub SUR_Activate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_Activate.Click
+        '---------------------------------------------activate a surcharge
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Try
+            ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage)
+        Catch ex As Exception
+        End Try
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        b_EsistonoMenu = True
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    '***************************************
+    Private Sub SUR_Deactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_Deactivate.Click
+        '---------------------------------------------deactivate a surcharge
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Try
+            ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage)
+        Catch ex As Exception
+        End Try
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        b_EsistonoMenu = True
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    '*******************************
+    'Menu Item Squares
+    '*******************************
+    Private Sub SUR_Edit_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_Edit.Click
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim frm As New FRM_EditSurfaceLoad(SelectedSurchargeIndex, Project3D.DesignSections(nSectionCur).MDSstage, oMySection)
+        b_EsistonoMenu = True
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    '********************************
+    'Menu Item Squares
+    Private Sub SUR_FromActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_FromActivate.Click
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+            Try
+                ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
+            Catch ex As Exception
+            End Try
+        End If
+        b_EsistonoMenu = True
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    Private Sub SUR_FromDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_FromDeactivate.Click
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+            Try
+                ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
+            Catch ex As Exception
+            End Try
+            b_EsistonoMenu = True
+            ExamineAllLinks(oMySection, Project3D.DesignSections)
+            Me.ParentForm.Invalidate()
+            DrawRoutines123()
+        End If
+    End Sub
+    '*******************************
+    'Menu Item Squares
+    '*******************************
+    Private Sub SUR_BeforeActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_BeforeActivate.Click
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Try
+            ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, Project3D.DesignSections(nSectionCur).MDSstage)
+        Catch ex As Exception
+        End Try
+        b_EsistonoMenu = True
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    Private Sub SUR_BeforeDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_BeforeDeactivate.Click
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Try
+            ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, Project3D.DesignSections(nSectionCur).MDSstage)
+        Catch ex As Exception
+        End Try
+        b_EsistonoMenu = True
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    '*******************************
+    'Menu Item Squares
+    '*******************************
+    Private Sub SUR_AllActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_AllActivate.Click
+        '--------------------------------------------surcharge, Activate All Stages
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+            Try
+                ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, Project3D.DesignSections(oMySection).Nstages)
+            Catch ex As Exception
+            End Try
+            b_EsistonoMenu = True
+            ExamineAllLinks(oMySection, Project3D.DesignSections)
+            Me.ParentForm.Invalidate()
+            DrawRoutines123()
+        End If
+    End Sub
+    Private Sub SUR_AllDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_AllDeactivate.Click
+        '---------------------------------------------surcharge, Deactivate All Stages
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+            Try
+                ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, Project3D.DesignSections(oMySection).Nstages)
+            Catch ex As Exception
+            End Try
+            b_EsistonoMenu = True
+            ExamineAllLinks(oMySection, Project3D.DesignSections)
+            Me.ParentForm.Invalidate()
+            DrawRoutines123()
+        End If
+    End Sub
+#End Region
+#Region "Line Load Click Men Item"
+    Private Sub LineL_Act_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineL_Act.Click
+        '---------------------------------------------activate a line load
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Try
+            ActivateLineLoad(Project3D.DesignSections(oMySection).LineLoads(Geometry), True, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage)
+        Catch ex As Exception
+        End Try
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        b_EsistonoMenu = True
+        MenuRedrawMode = 0
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    Private Sub LineL_Deact_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineL_Deact.Click
+        '---------------------------------------------deactivate a line load
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Try
+            ActivateLineLoad(Project3D.DesignSections(oMySection).LineLoads(Geometry), False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage)
+        Catch ex As Exception
+        End Try
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        b_EsistonoMenu = True
+        MenuRedrawMode = 0
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    '*******************************
+    'Menu Item Squares
+    '*******************************
+    Private Sub LineL_Edit_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineL_Edit.Click
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim frm As New FRM_EditLineLoad(Geometry, Project3D.DesignSections(nSectionCur).MDSstage, oMySection)
+        b_EsistonoMenu = True
+        MenuRedrawMode = 0
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+    Private Sub LineL_fromAct_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFromActItem.Click
+        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+            Try
+                ActivateLineLoad(Project3D.DesignSections(oMySection).LineLoads(Geometry), True, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).Nstages)
+            Catch ex As Exception
+            End Try
+        End If
+        b_EsistonoMenu = True
+        MenuRedrawMode = 0
+        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        Me.ParentForm.Invalidate()
+        DrawRoutines123()
+    End Sub
+#End Region
+End Class

@@ -1,0 +1,409 @@
+Partial Public Class FormMainNew
+    Inherits System.Windows.Forms.UserControl
+
+    Private _activeSlot As Integer
+    Private _originY As Integer
+
+    Private Sub DeleteStageToolStripMenuItem_Click(sender As System.Object, e As Global.System.EventArgs) Handles DeleteStageToolStripMenuItem.Click
+        _needsRepaint = True
+        _stageChanged = False
+
+        Dim sMsgTitle As String = "Delete Stage: " & ModelInfo.Project3D.DesignSections(nSectionCur).Stages(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage).Name
+        sMsgTitle &= " from Stage " & CStr(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage)
+
+        Dim sMsg As String = UnitConversions.AppTitle & TextDecoder.Decode("", 63716)
+        If UnitConversions.StageCount = 1 Then
+            sMsg = UnitConversions.AppTitle & TextDecoder.Decode("", 61210)
+
+            sMsgTitle = "Удалить Стадию: " & ModelInfo.Project3D.DesignSections(nSectionCur).Stages(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage).Name
+            sMsgTitle &= " из Стадии " & CStr(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage)
+        End If
+
+        Dim answer As MsgBoxResult = MsgBox(sMsgTitle, CType(BinaryResources.GetInt(2), MsgBoxStyle), sMsg)
+
+        If answer = CType(BinaryResources.GetInt(17), MsgBoxResult) Then
+            SummaryTableBuilder.PrimaryFlag = True
+            SummaryTableBuilder.DeleteStageDS(ModelInfo.Project3D.DesignSections, nSectionCur, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, False)
+        End If
+
+        ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage = Math.Max(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, 0)
+        Try
+            ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage = Math.Min(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nSectionCur).Stages().Count - 1)
+            Dim nParent As Integer = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+            Dim nStageCurPrev As Integer = ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage
+            Dim maxc() As Integer
+            Call SummaryTableBuilder.FindAllChildrenIndexes(maxc, nSectionCur)
+            If maxc Is Nothing Then
+            Else
+                For iChild As Integer = 0 To maxc.GetUpperBound(0)
+                    Dim nChild As Integer = maxc(iChild)
+                    ModelInfo.Project3D.DesignSections(nChild).CurrentStage = Math.Max(0, nStageCurPrev - 1)
+                Next
+                ModelInfo.Project3D.DesignSections(nParent).CurrentStage = Math.Max(0, nStageCurPrev - 1)
+            End If
+            SectionTabs.SelectTab(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage)
+        Catch ex As Exception
+        End Try
+
+        _stageChanged = True
+        SummaryTableBuilder.PrimaryFlag = False
+        SummaryTableBuilder.ShowLabels = True
+        UnitConversions.ShowNews = True
+        _needsRepaint = False
+        Me.ParentForm.Invalidate()
+        Me.Refresh()
+    End Sub
+
+    Private Sub InsertStageToolStripMenuItem_Click(sender As System.Object, e As Global.System.EventArgs) Handles InsertStageToolStripMenuItem.Click
+        UnitConversions.IsCalculated = False
+        _needsRepaint = True
+        _stageChanged = False
+
+        Dim nStage As Integer = ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage
+        SummaryTableBuilder.InsertStageDS(ModelInfo.Project3D.DesignSections, nSectionCur, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage)
+        ModelInfo.Project3D.DesignSections(nSectionCur).Nstages = ModelInfo.Project3D.DesignSections(nSectionCur).Stages().Count - 1
+        _stageChanged = True
+        Update_TBstages(ModelInfo.Project3D.DesignSections(nSectionCur), SectionTabs)
+        Try
+            SectionTabs.SelectedIndex = nStage
+        Catch
+        End Try
+        UnitConversions.ShowNews = True
+
+        _needsRepaint = False
+        Me.ParentForm.Invalidate()
+        Try
+            SectionTabs.SelectedIndex = ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage
+        Catch
+        End Try
+
+        Me.Refresh()
+    End Sub
+
+    Private Sub EditNameToolStripMenuItem_Click(sender As System.Object, e As Global.System.EventArgs) Handles EditNameToolStripMenuItem.Click
+        Try
+            Dim nStage As Integer = SectionTabs.SelectedIndex
+            ValueMaskedTextBox.Left = CommandInput.Left
+            ValueMaskedTextBox.Top = CommandInput.Top
+            ValueMaskedTextBox.Height = CommandInput.Height
+            ValueMaskedTextBox.Width = CommandInput.Width
+            ValueMaskedTextBox.Text = ModelInfo.Project3D.DesignSections(nSectionCur).Stages(nStage).Name
+            ValueMaskedTextBox.BringToFront()
+            ValueMaskedTextBox.Visible = True
+            ValueMaskedTextBox.Show()
+            ValueMaskedTextBox.Focus()
+
+        Catch
+        End Try
+    End Sub
+
+    Private Sub MTXT_VAL1(sender As Object, e As System.EventArgs) Handles ValueMaskedTextBox.LostFocus
+        ValueMaskedTextBox.Hide()
+        ValueMaskedTextBox.Visible = False
+
+        Try
+
+            Dim sss1 As String = ValueMaskedTextBox.Text
+            Dim nStage As Integer = SectionTabs.SelectedIndex
+            If sss1 <> "" Then
+                Dim nParent As Integer = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+                ModelInfo.Project3D.DesignSections(nParent).Stages(nStage).Name = sss1
+                SectionTabs.TabPages(nStage).Text = sss1
+                SummaryTableBuilder.ExamineAllLinks(nParent, ModelInfo.Project3D.DesignSections)
+                UnitConversions.ShowNews = True
+                Me.ParentForm.Invalidate()
+            End If
+        Catch
+        End Try
+    End Sub
+
+    Private Sub MTXT_VAL1_KeyPressed(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles ValueMaskedTextBox.KeyDown
+
+        If e.KeyValue = BinaryResources.GetInt(24) Then
+
+            Me.Focus()
+
+        End If
+    End Sub
+    Public Function Gen_Men_L(sender As Object, e As EventArgs) Handles GenMenuContextMenu.Popup
+
+    End Function
+
+    Public Function Gen_Men(sender As Object, e As EventArgs) Handles GenMenuContextMenu.Disposed
+        Dim c As Integer
+        Try
+            c = CInt(sender.Tag)
+
+        Catch
+        End Try
+
+        Return c
+    End Function
+    Public Function Gen_Act_Click(sender As Object, e As EventArgs) As Integer Handles Gen_Act.Click
+        Dim mtag As Integer
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Try
+            mtag = CInt(sender.Tag.ToString)
+
+        Catch ex As Exception
+
+        End Try
+        GenMenuContextMenu.Tag = mtag
+        _lastContextValue = mtag
+
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        _lastClickX = -1
+        _lastClickY = -1
+        DrawRoutines123()
+        Me.ParentForm.Invalidate()
+
+        Return mtag
+    End Function
+    Public Function Gen_Deact_Click(sender As Object, e As EventArgs) As Integer Handles Gen_Deact.Click
+        Dim mtag As Integer
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Try
+
+            mtag = CInt(sender.Tag)
+        Catch ex As Exception
+        End Try
+        GenMenuContextMenu.Tag = mtag
+        _lastContextValue = mtag
+
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        _lastClickX = -1
+        _lastClickY = -1
+        DrawRoutines123()
+        Me.ParentForm.Invalidate()
+
+        Return mtag
+    End Function
+
+    Public Function Gen_Edit1_Click(sender As Object, e As EventArgs) As Integer Handles Gen_Edit.Click
+
+        Dim mtag As Integer
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Try
+
+            mtag = CInt(sender.Tag)
+        Catch ex As Exception
+        End Try
+        GenMenuContextMenu.Tag = mtag
+        _lastContextValue = mtag
+
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        _lastClickX = -1
+        _lastClickY = -1
+        DrawRoutines123()
+        UnitConversions.ShowNews = True
+        UnitConversions.FlagFe = True
+        Me.ParentForm.Invalidate()
+
+        Return mtag
+    End Function
+    Public Function Gen_FromAct_Click(sender As Object, e As EventArgs) As Integer Handles Gen_FromAct.Click
+        Dim mtag As Integer
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Try
+
+            mtag = CInt(sender.Tag)
+        Catch ex As Exception
+        End Try
+        GenMenuContextMenu.Tag = mtag
+        _lastContextValue = mtag
+
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        _lastClickX = -1
+        _lastClickY = -1
+        UnitConversions.ShowNews = True
+        UnitConversions.FlagFe = True
+        Me.ParentForm.Invalidate()
+
+        Return mtag
+    End Function
+    Public Function Gen_FromDeact_Click(sender As Object, e As EventArgs) As Integer Handles Gen_FromDeact.Click
+        Dim mtag As Integer
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Try
+
+            mtag = CInt(sender.Tag)
+        Catch ex As Exception
+        End Try
+        _lastContextValue = mtag
+
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        _lastClickX = -1
+        _lastClickY = -1
+        DrawRoutines123()
+        UnitConversions.ShowNews = True
+        UnitConversions.FlagFe = True
+        Me.ParentForm.Invalidate()
+
+        Return mtag
+    End Function
+
+    Public Function Gen_BeforeAct_Click(sender As Object, e As EventArgs) As Integer Handles Gen_BeforeAct.Click
+        Dim mtag As Integer
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Try
+            mtag = CInt(sender.Tag)
+        Catch ex As Exception
+        End Try
+
+        _lastContextValue = mtag
+
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        _lastClickX = -1
+        _lastClickY = -1
+        DrawRoutines123()
+        Me.ParentForm.Invalidate()
+
+        Return mtag
+    End Function
+    Public Function Gen_BeforeDeact_Click(sender As Object, e As EventArgs) As Integer Handles Gen_BeforeDeact.Click
+        Dim mtag As Integer
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Try
+            mtag = CInt(sender.Tag)
+        Catch ex As Exception
+        End Try
+
+        _lastContextValue = mtag
+
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        _lastClickX = -1
+        _lastClickY = -1
+        DrawRoutines123()
+        Me.ParentForm.Invalidate()
+
+        Return mtag
+    End Function
+    Public Function Gen_AllAct_Click(sender As Object, e As EventArgs) As Integer Handles Gen_AllAct.Click
+        Dim mtag As Integer
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Try
+            mtag = CInt(sender.Tag)
+        Catch ex As Exception
+        End Try
+
+        _lastContextValue = mtag
+
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        _lastClickX = -1
+        _lastClickY = -1
+        DrawRoutines123()
+        Me.ParentForm.Invalidate()
+
+        Return mtag
+    End Function
+    Public Function Gen_AllDeact_Click(sender As Object, e As EventArgs) As Integer Handles Gen_AllDeact.Click
+        Dim mtag As Integer
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Try
+            mtag = CInt(sender.Tag)
+        Catch ex As Exception
+        End Try
+
+        _lastContextValue = mtag
+
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        _lastClickX = -1
+        _lastClickY = -1
+        DrawRoutines123()
+        Me.ParentForm.Invalidate()
+
+        Return mtag
+    End Function
+
+    Public Sub FormMainNew_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        MainToolBar.Top = Me.Height - BinaryResources.GetInt(306)
+        CommandInput.Top = StatusBar.Top + BinaryResources.GetInt(2)
+        CommandInput.Width = Me.Width - BinaryResources.GetInt(71)
+    End Sub
+    Private Sub UpdateMyDetectionPaths(nBattrib As Integer, nBText As Integer, nBExtra As Integer,
+                                    ByRef Gr As Graphics, ByRef a0 As Double, ByRef nbIDLabel As Double, ByRef nbExtra2 As Double,
+                                    ByRef fontSTR As Font, ByRef fontSTR2 As Font, ByRef myEpsilon As Double)
+
+        Try
+
+            Dim nPar As Integer = UnitConversions.SelectedLoadCase
+            nPar = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nPar)
+            If nPar < 0 Then
+                nPar = UnitConversions.SelectedLoadCase
+            End If
+            If ModelInfo.Project3D.DesignSections(UnitConversions.SelectedLoadCase).IsCalculated Then
+                nPar = UnitConversions.SelectedLoadCase
+            End If
+            PathDetection.UpdateDetectionPaths(ModelInfo.Project3D.DesignSections(nPar), UnitConversions.SelectedLoadCase,
+                                 ModelInfo.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GroundProfile,
+                                 nBattrib, nBText, nBExtra, Gr,
+                                 a0, nbIDLabel, nbExtra2, fontSTR, fontSTR2, myEpsilon,
+                                 ModelInfo.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Geometry, ModelInfo.Project3D)
+        Catch ex As Exception
+        End Try
+
+    End Sub
+    Private Sub DrawTemporaryItems(ByRef Grp As Graphics, ByRef DesignSections_i As SummaryTableBuilder.DesignSection, ByRef NewId As Integer,
+                                   iLayer As GraphDrawing2.GraphSettings, ByRef nXnew As Integer, ByRef nYnew As Integer,
+                                   ByRef dpx As Double, ByRef dpz As Double)
+
+        If DeepCommandManager.IsActive("Line Load (X)") Then
+            Try
+                _lineLoadBuffer.IsSurface = True
+                _lineLoadBuffer.IsOnWall = False
+                _lineLoadBuffer.PxLoads(NewId) = BinaryResources.GetDouble(8)
+                _lineLoadBuffer.PzLoads(NewId) = BinaryResources.GetDouble(9)
+                _lineLoadBuffer.IsActive(NewId) = True
+                Call TempLineLoad_Draw(Grp, DesignSections_i, NewId, iLayer, nXnew, nYnew, dpx)
+            Catch ex As Exception
+                Call TempLineLoad_Redim(True, False)
+            End Try
+        ElseIf DeepCommandManager.IsActive("Line Load (Z)") Then
+            Try
+                _lineLoadBuffer.IsSurface = False
+                _lineLoadBuffer.IsOnWall = False
+                _lineLoadBuffer.PxLoads(NewId) = BinaryResources.GetDouble(9)
+                _lineLoadBuffer.PzLoads(NewId) = BinaryResources.GetDouble(8)
+                _lineLoadBuffer.IsActive(NewId) = True
+                Call TempLineLoad_Draw(Grp, DesignSections_i, NewId, iLayer, nXnew, nYnew, dpz)
+            Catch ex As Exception
+                Call TempLineLoad_Redim(False, False)
+            End Try
+        ElseIf DeepCommandManager.IsActive("Surcharge") Then
+            If CachedStageIndex = 1 Then
+                Try
+                    Call TempSurcharge_Draw(Grp, DesignSections_i, NewId, iLayer, nXnew, nYnew, dpx)
+                Catch ex As Exception
+                End Try
+            End If
+
+        ElseIf DeepCommandManager.IsActive("Add a Wall Surcharge") Then
+            If CachedStageIndex = 1 Then
+                Try
+                    Structures.IsOnWall = True
+                    Structures.Stages(NewId).IsActive = True
+                    Call TempSurcharge_Draw(Grp, DesignSections_i, NewId, iLayer, nXnew, nYnew, dpx)
+                Catch ex As Exception
+                End Try
+            End If
+
+        ElseIf DeepCommandManager.IsActive("Add a Helical Support") Then
+            If CachedStageIndex = 1 Then
+                Try
+                    Call TempHelicalSupport_Draw(Grp, DesignSections_i, NewId, iLayer, nXnew, nYnew, dpx)
+                Catch ex As Exception
+                End Try
+            End If
+
+        End If
+    End Sub
+End Class

@@ -1,0 +1,290 @@
+Imports DevExpress.Utils.Extensions
+Imports GMap.NET
+Imports Assets
+Imports DeepEx
+Imports DevExpress.Utils.Svg
+Imports System.Drawing.Text
+Imports DevExpress.Utils.Drawing
+Imports Newtonsoft.Json
+Imports GeometryLib
+Imports DevExpress.XtraPrinting
+Imports DeepEx.uCalculationZedGraph
+Imports System.CodeDom
+Imports DevExpress.Utils.Drawing.Helpers
+
+Partial Public Class FormMainNew
+    Inherits UserControl
+
+    Private MouseY As Double
+
+    Private LastStageIndex As Integer
+
+    Dim _clickXs(), _clickYs() As Double                  'used to store mouse points for drawing plots
+
+    Dim _dragStartX As Double
+
+
+#Disable Warning BC40008 ' Type or member is obsolete
+#Enable Warning BC40008 ' Type or member is obsolete
+#Disable Warning BC40008 ' Type or member is obsolete
+#Enable Warning BC40008 ' Type or member is obsolete
+
+    Public Sub Key_Press(sender As Object, ex As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress, CommandInput.KeyPress, ifg.KeyPress
+        Dim at, my, mr As Double
+        Dim pm As Integer
+        Dim n As Integer
+        Dim nk As String
+        Dim iq, ir As Integer
+        Dim nt As Integer
+
+        Dim nOldSecCur As Integer = Project3D.DesignSections(nSectionCur).BEAM_to_FEA_Parent
+
+        For pm = 0 To Project3D.DesignSections.GetUpperBound(0)
+            nt = Math.Max(nt, Project3D.DesignSections(pm).Stages.Count - 1)
+        Next
+
+        AppState.AutoUpdate = False
+
+        nk = ex.KeyChar.ToString
+        n = Asc(ex.KeyChar)
+
+        If n = 73 Then
+            DeepCommandManager.PushButton(StringResources.Decode("", 59495), False)
+            Me.CachedStageIndex = 0
+
+        Else
+
+            iq = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, nSectionCur)
+
+            If n = 24 Then '   ctrl x
+
+                Dim bOK As Boolean
+                If Project3D.DesignSections(nSectionCur).IsCalculated Or Project3D.DesignSections(nSectionCur).Stages(nOldSecCur).IsCalculated Then
+                    bOK = True
+                End If
+
+                AppState.AutoUpdate = False
+
+                Dim DefaultValue$ = CommandInput.Text
+                If DeepCommandManager.IsActive(StringResources.Decode("", 59009)) Then
+
+                    DefaultValue = CommandInput.Text
+                    If AppState.TEXT_ToCoordinates(DefaultValue, at, my, mr, StringResources.Decode("", 61729), 0, True) Then
+                        Me.CachedStageIndex += 1
+                        If Me.CachedStageIndex = 1 Then  '...first click
+
+                            Me.MouseX = at
+                            Me.MouseY = my
+
+                            Me._clickXs(1) = at
+                            Me._clickYs(1) = my
+
+                        ElseIf Me.CachedStageIndex >= 4 Then '...second click
+                            Me.MouseX = at
+                            Me.MouseY = my
+                            Me._clickXs(4) = at
+                            Me._clickYs(4) = mr
+
+                            SummaryTableBuilder.ResetCalculated(Project3D.DesignSections(iq).Stages, nOldSecCur, True)
+                            Try
+                                SummaryTableBuilder.AddNewSurfaceSurcharge _
+                                (Project3D.DesignSections(iq).Surcharges, Me._clickXs(1), Me._clickYs(1), Me._clickXs(4), Me._clickYs(4), NumericConstants.GetDouble(9), NumericConstants.GetDouble(8), iq)
+                            Catch ex1 As Exception
+                            End Try
+
+                            SummaryTableBuilder.ExamineAllLinks(iq, Project3D.DesignSections)
+
+                            Me.CachedStageIndex = 0
+
+                            DrawRoutines123()
+                        End If
+                    End If
+
+                ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 59454)) Then
+
+                    DefaultValue = CommandInput.Text
+                    If AppState.TEXT_ToCoordinates(DefaultValue, at, my, mr, StringResources.Decode("", 61729), 0, True) Then
+                        Me.CachedStageIndex += 1
+                        If Me.CachedStageIndex = 1 Then  '...first click
+
+                            Me.MouseX = at
+                            Me.MouseY = my
+
+                            Me._clickXs(1) = at
+                            Me._clickYs(1) = my
+
+                            Try
+                                SummaryTableBuilder.AddNewSurfaceLineLoad(Project3D.DesignSections(iq).LLoads, False, _
+                                                         Me._clickXs(1), Me._clickYs(1), NumericConstants.GetDouble(9), NumericConstants.GetDouble(8), iq)
+
+                                SummaryTableBuilder.ExamineAllLinks(iq, Project3D.DesignSections)
+                                Me.CachedStageIndex = 0
+                            Catch ex1 As Exception
+
+                                Me.CachedStageIndex = 0
+                                SummaryTableBuilder.RedimMyLineLoads(Project3D.DesignSections(iq).LLoads, _
+                                                    Project3D.DesignSections(iq).Stages.Count - 1)
+                                SummaryTableBuilder.AddNewSurfaceLineLoad(Project3D.DesignSections(iq).LLoads, True, _
+                                                         Me._clickXs(1), Me._clickYs(1), NumericConstants.GetDouble(9), NumericConstants.GetDouble(8), iq)
+
+                                SummaryTableBuilder.ExamineAllLinks(iq, Project3D.DesignSections)
+
+                            End Try
+
+                        End If
+                    End If
+                End If
+
+                Me.CommandInput.Text = ""
+                DrawRoutines123()
+
+            ElseIf n = 19 Then
+                Try
+                    nk = Me.CommandInput.Text
+                    ir = nk.Length - 1
+                    If ir > 0 Then
+                        nk = nk.Substring(0, ir)
+                    ElseIf ir = 0 Then
+                        nk = ""
+                    End If
+                Catch ex1 As Exception
+                End Try
+            Else
+                nk = ex.KeyChar
+            End If
+
+        End If
+
+        UpdateCurrentCommand()
+    End Sub
+
+    Private Sub ME_MouseMOVE(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+
+        SummaryTableBuilder.PrimaryLabel = StringResources.Decode("", 62818)
+
+        Try
+
+            If DeepCommandManager.IsActive(StringResources.Decode("", 59282)) Then  '...PAN
+                If e.Button = NumericConstants.GetInt(2238) Then
+                    If ActionCode >= 0 Then
+                        RedrawPending = True
+                        Me.Cursor = Cursors.NoMove2D
+                    End If
+                Else
+                    Me.Cursor = Cursors.Hand
+                End If
+            Else
+                Me.Cursor = Cursors.Default
+            End If
+
+            Me.MouseX = e.X
+            Me.MouseY = e.Y
+
+            Me.AnchorPoint.X = e.X
+            Me.AnchorPoint.Y = e.Y
+
+            Me.MouseX = (Me.MouseX - Me.HitIndex) / Project3D.DesignSections(nSectionCur).View.ScaleX + Project3D.DesignSections(nSectionCur).View.Xmin
+            Me.MouseY = (Me.HitColumn - Me.MouseY) / Project3D.DesignSections(nSectionCur).View.ScaleY + Project3D.DesignSections(nSectionCur).View.Ymax
+
+
+            If Me.MouseX < Project3D.DesignSections(nSectionCur).ProjectInfo.Left Then Me.MouseX = Project3D.DesignSections(nSectionCur).ProjectInfo.Left
+            If Me.MouseX > Project3D.DesignSections(nSectionCur).ProjectInfo.Right Then Me.MouseX = Project3D.DesignSections(nSectionCur).ProjectInfo.Right
+            If Me.MouseY > Project3D.DesignSections(nSectionCur).View.Ymax Then Me.MouseY = Project3D.DesignSections(nSectionCur).View.Ymax
+            If Me.MouseY < Project3D.DesignSections(nSectionCur).View.Ymin Then Me.MouseY = Project3D.DesignSections(nSectionCur).View.Ymin
+
+            If AppState.SnapToGrid Then
+
+                Me.MouseX = Math.Round(Me.MouseX / AppState.GridSpacing, 0) * AppState.GridSpacing
+                Me.MouseY = Math.Round(Me.MouseY / AppState.GridSpacing, 0) * AppState.GridSpacing
+
+            End If
+
+            Me.MouseX = Math.Round(Me.MouseX, 3)
+            Me.MouseY = Math.Round(Me.MouseY, 3)
+
+            Dim sForce$ = "Force (Tz):"
+            If AppState.ForceAxis = 1 Then sForce = "Force (Ty ):"
+
+            InfoStatusBar.Panels.Item(0).Text = sForce & (Project3D.DesignSections(nSectionCur).BEAM_to_FEA_Parent) & " Stage :" &
+                        (Project3D.DesignSections(nSectionCur).Stages.Count - 1)
+
+            InfoStatusBar.Panels.Item(1).Text = "   X: " & Me.MouseX
+            InfoStatusBar.Panels.Item(3).Text = "   Y: " & Me.MouseY
+
+            InfoStatusBar.Panels.Item(17).Text = Math.Round((Project3D.DesignSections(nSectionCur).View.ScaleX /
+                                                  Project3D.DesignSections(nSectionCur).View.ScaleY), 3) & " "
+
+            If Not CBool(AppState.DrawButtonsArePushed()) Then
+                InfoStatusBar.Panels.Item(2).Text = ""
+            End If
+
+
+            UpdateCurrentCommand()
+
+            Dim rs As Boolean = False
+            DetectMouseIsOver(nSectionCur, rs)
+
+
+            If DeepCommandManager.IsActive(StringResources.Decode("", 57596)) Then
+
+                DrawRoutines123()
+
+            ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 62573)) Then
+
+                DrawRoutines123()
+
+            ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 58297)) Then
+
+                DrawRoutines123()
+            ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 59495)) Then
+
+                DrawRoutines123()
+            ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 59291)) Then
+
+                DrawRoutines123()
+            ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 58064)) Then
+
+                DrawRoutines123()
+            ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 62145)) Then
+
+                DrawRoutines123()
+            ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 58862)) Then
+
+                DrawRoutines123()
+            ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 62586)) Then
+
+                DrawRoutines123()
+            ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 60595)) _
+                    AndAlso Me.CachedStageIndex > 0 Then
+
+                DrawRoutines123()
+            ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 63227)) _
+                AndAlso Me.CachedStageIndex > 0 Then
+
+                DrawRoutines123()
+            ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 62549)) _
+                    AndAlso Me.CachedStageIndex > 0 Then
+
+                DrawRoutines123()
+            ElseIf DeepCommandManager.IsActive(StringResources.Decode("", 58862)) _
+                    AndAlso Me.CachedStageIndex > 0 Then
+
+                DrawRoutines123()
+            ElseIf rs Then
+
+                DrawRoutines123()
+
+            End If
+
+            If CommandInput.Focused = False Then
+                CommandInput.Focus()
+            End If
+
+        Catch ex As Exception
+        End Try
+
+
+    End Sub
+
+
+End Class

@@ -1,0 +1,797 @@
+Imports Elegant.Ui
+Imports DevExpress.XtraPrinting
+Imports DevExpress.XtraPrinting.Control
+Imports System.Runtime.InteropServices
+Imports DevExpress.Utils
+Imports System.Security.Cryptography.X509Certificates
+Imports RenveVo.Excavation
+Imports RenveVo.Bolts
+Imports RenveVo.On_Off_Switch
+Imports System.Drawing.Drawing2D
+Imports RenveVo.LateralLoad
+Imports System.Security.AccessControl
+Imports System.Numerics
+Imports System.Windows.Forms.DataVisualization
+Imports RenveVo.Forms
+Imports RenveVo.Command
+Imports Clipper2Lib
+Imports RenveVo.Piping
+Imports RenveVo.Seismic
+Imports RenveVo.ToPoint
+Imports RenveVo.FEMod
+Imports RenveVo.API.Tables
+
+Partial Public Class FormMainNew
+    Inherits UserControl
+
+    '*************************
+    'This module draws the project
+    '*************************
+    Public Sub DrawProject(ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByVal nSection As Integer)
+        InfoStatusBar.Panels(0).Text = "Design Section " & Project3D.DesignSections(nSection).CurrentStage
+
+        SummaryTableBuilder.PrimaryLabel = ""
+
+        InfoStatusBar.Panels(5).Text = "Project name: " & GeneralInfo().Panel & " Description: " & GeneralInfo().Finish & " Basis:" & GeneralInfo().Material & ")"
+
+
+        Dim MyLegendStartY As Integer = 377
+        Dim MyLoadLegendY As Integer = MyLegendStartY
+        Dim LegendsOnSide As Boolean = False
+        Dim MyDegOfUnitySummary As String
+        Dim MySoilLayerLegendY As Integer = Me.HitColumn - 290
+        Dim MySoilLayerLegendHeight As Integer = 7
+        Dim MySoilLayerLegendPosition As Point = New Point
+        Dim MyGWlegendPosition As Point = New Point
+        Dim MyLegendHeight As Integer = -1
+        Dim MyLegendStepX As Integer = 364
+        Dim DrawLegendsOnSide As Boolean = False
+        Dim ResultLegendsOnSide As Boolean, DrawPrintBorder As Boolean
+        Dim MyLegendStepY As Integer = 373
+        Dim AnalysisTitleOnSide As Boolean = False
+        Dim ResultsAreShown As Boolean = False
+        Dim SoilCodeFont As Font = AppState.TitleFont
+        Dim GeneralLegendFont As Font = AppState.LabelFont
+        Dim FontTab4 As Font = AppState.ValueFont
+        Dim SideTableFont As Font = AppState.LabelFont
+        Dim UsePrintPageSetup As Boolean = False
+
+        'First check if this section is linked to another design section, and adjust global variables accordingly
+        Dim nSectionD = nSection
+        nSectionD = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, nSectionD)
+        If nSectionD < 0 Then nSectionD = nSection
+
+        'Then assign values to each tabpage, depending on stage to be drawn
+        Try
+            For c As Integer = 0 To Project3D.DesignSections(nSectionD).Stages().Count - 1
+                SectionTabs.TabPages(c).Text = Project3D.DesignSections(nSectionD).Stages(c).Name
+            Next
+        Catch ex As Exception
+
+        End Try
+
+        'Check which construction stage is selected
+        DrawLegendsOnSide = False
+        If Project3D.DesignSections(nSection).CurrentStage <> SectionTabs.SelectedIndex Then
+            Project3D.DesignSections(nSection).CurrentStage = Math.Min(SectionTabs.SelectedIndex, Project3D.DesignSections(nSection).Stages().Count - 1)
+            Project3D.DesignSections(nSection).CurrentStage = Math.Max(Project3D.DesignSections(nSection).CurrentStage, 0)
+        End If
+        Dim iStage As Integer = Project3D.DesignSections(nSection).CurrentStage
+
+        'assign values to drawing scales
+        Project3D.DesignSections(nSection).GroundProfile.Xmax = Project3D.DesignSections(nSection).Geometry.Right
+        Project3D.DesignSections(nSection).GroundProfile.Xmin = Project3D.DesignSections(nSection).Geometry.Left
+        Project3D.DesignSections(nSection).GroundProfile.Ymax = Project3D.DesignSections(nSection).Geometry.Top
+        Project3D.DesignSections(nSection).GroundProfile.Ymin = Project3D.DesignSections(nSection).Geometry.Bottom
+        Project3D.DesignSections(nSection).GroundProfile.XLabel = "Soil Color Levels (" & Project3D.DesignSections(nSection).ProjectInfo.Panel & ")"
+        Project3D.DesignSections(nSection).GroundProfile.YLabel = "Fs Levels (" & Project3D.DesignSections(nSection).ProjectInfo.Panel & ")"
+
+
+        Dim MyWidthAvailable As Integer = MyWidth, MySoilLayerLegendWidth As Integer = 899
+        MyHeight = Me.Height - Me.BottomMargin - Me.HitColumn
+        DrawLegendsOnSide = False
+
+        If (Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) AndAlso Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = False Then
+            Select Case Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Index
+                Case 257, 258
+                    MySoilLayerLegendWidth = 831
+            End Select
+        End If
+
+        If AppState.ShowHingeSymbols = False Then
+
+            If (Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) Then
+                DrawLegendsOnSide = True
+            End If
+            If Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic Then
+                If AppState.MemberFlags(23) Then
+                    AnalysisTitleOnSide = True
+                End If
+                If AppState.MemberFlags(22) Then
+                    AnalysisTitleOnSide = True
+                End If
+                If AppState.MemberFlags(27) Then
+                    AnalysisTitleOnSide = True
+                End If
+                If AppState.MemberFlags(28) Then
+                    AnalysisTitleOnSide = True
+                End If
+                If AppState.MemberFlags(26) Then
+                    AnalysisTitleOnSide = True
+                End If
+            End If
+            If Project3D.DesignSections(nSection).IsCalculated Then
+                ResultLegendsOnSide = False
+                If AppState.MemberFlags(71) Then
+                    ResultLegendsOnSide = True
+                    AnalysisTitleOnSide = True
+                End If
+                If AppState.ShowCentroids Or ResultLegendsOnSide Or AppState.ShowAnnotations Or AppState.ShowDimensionLines Then
+                    AnalysisTitleOnSide = True
+                End If
+            End If
+            If AnalysisTitleOnSide Then DrawLegendsOnSide = True
+        Else
+            MyWidthAvailable = MyWidth - MySoilLayerLegendWidth - 37
+            If Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic Then
+                If AppState.MemberFlags(23) Then
+                    AnalysisTitleOnSide = True
+                End If
+                If AppState.MemberFlags(22) Then
+                    AnalysisTitleOnSide = True
+                End If
+                If AppState.MemberFlags(27) Then
+                    AnalysisTitleOnSide = True
+                End If
+                If AppState.MemberFlags(28) Then
+                    AnalysisTitleOnSide = True
+                End If
+                If AppState.MemberFlags(26) Then
+                    AnalysisTitleOnSide = True
+                End If
+            End If
+            If Project3D.DesignSections(nSection).IsCalculated Then
+                ResultLegendsOnSide = False
+                If AppState.MemberFlags(71) Then
+                    ResultLegendsOnSide = True
+                    AnalysisTitleOnSide = True
+                End If
+                If AppState.ShowCentroids Or ResultLegendsOnSide Or AppState.ShowAnnotations Or AppState.ShowDimensionLines Then
+                    AnalysisTitleOnSide = True
+                End If
+            End If
+        End If
+
+        'Make font smaller if the available height is small
+        If (Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) AndAlso MyHeight - Me.HitColumn < 809 Then
+            Dim nLegendLines As Integer = 77
+            If Project3D.DesignSections(nSection).Stages(0).UseConventional = False Then nLegendLines -= 5
+            If Project3D.DesignSections(nSection).Stages(0).UseSprings = False Then nLegendLines -= 5
+            If Project3D.DesignSections(nSection).Stages(0).EQ_Use Then nLegendLines += 5
+            nLegendLines += 1
+            Dim fontSize As Double = (MyHeight - Me.HitColumn - SectionTabs.Height - InfoStatusBar.Height) / nLegendLines
+            fontSize = Int(fontSize)
+            fontSize = Math.Max(fontSize, 7)
+            SideTableFont = New Font(AppState.LabelFont.FontFamily, CSng(fontSize), FontStyle.Regular, GraphicsUnit.Pixel)
+        End If
+
+        If DrawLegendsOnSide Then
+            MyWidthAvailable = MyWidth - MySoilLayerLegendWidth - 42
+            If AppState.ShowHingeSymbols Then
+                MySoilLayerLegendY = MyGWlegendPosition.Y + 307
+            Else
+                MySoilLayerLegendY = Me.HitColumn
+            End If
+        End If
+        MySoilLayerLegendPosition.X = MyWidthAvailable + 42
+        MyGWlegendPosition.X = MySoilLayerLegendPosition.X
+        MyGWlegendPosition.Y = Me.HitColumn - 42
+
+
+        'check to see if the space is enough to draw both legends. Otherwise move things to the left
+        If (Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) AndAlso (MyHeight < (65 + MyLegendStepY + 42) And AnalysisTitleOnSide) Then
+            MyWidthAvailable = MyWidthAvailable - 364 'move to the left
+            DrawPrintBorder = True
+
+
+            MySoilLayerLegendPosition.X = MyWidthAvailable + 364
+            MyGWlegendPosition.X = MyWidthAvailable + 42
+            MyGWlegendPosition.Y = Me.HitColumn
+            MySoilLayerLegendY = Me.HitColumn - 42
+        End If
+
+
+        GraphDrawing2.SetDrawingScales(Project3D.DesignSections(nSection).GroundProfile, MyWidthAvailable, MyHeight, Me.HitIndex, Me.HitColumn)
+        If AppState.FlagFk Then GraphDrawing2.SetDrawingScaleActual(g, Project3D.DesignSections(nSection).GroundProfile, Project3D.GeneralInfo, AppState.DefaultSpacing)
+        Me.DetectionScaleX = AppState.DetermineLoadDrawingScale(iStage, Project3D.DesignSections(nSection), Project3D.DesignSections(nSection).GroundProfile, False, True)
+        Me._marginTop = AppState.DeterminePlateLoadDrawingScale(iStage, Project3D.DesignSections(nSection), Project3D.DesignSections(nSection).GroundProfile)
+        Me.DetectionScale = AppState.DetermineLoadDrawingScale(iStage, Project3D.DesignSections(nSection), Project3D.DesignSections(nSection).GroundProfile, True, False)
+        Me.DetectionScale *= 68 * 0.75
+
+        Dim dsProj As GraphDrawing2.GraphSettings, dsData As ProjectInfoHelper.ProjectInfo2
+        dsProj = Project3D.DesignSections(nSection).GroundProfile
+        dsData = Project3D.DesignSections(nSection).Geometry
+        If AppState.ResultAxesDisplayed(Project3D.DesignSections(nSection), iStage, AppState.MemberFlags) Then
+            Me.DetectionScaleX /= 43
+            Me.DetectionScale /= 43
+        End If
+
+        ResultsAreShown = SummaryTableBuilder.ResultsAreShown(Project3D.DesignSections(nSection), iStage, AppState.MemberFlags)
+        If Project3D.DesignSections(nSection).IsCalculated And AppState.ShowGridNumbers Then
+            LegendsOnSide = ResultsAreShown
+            MyLegendStartY = CInt(AppState.CutoffDepth)
+            MyLoadLegendY = Math.Max(MyLegendStartY - 71, 0)
+        End If
+
+
+        g.SmoothingMode = SmoothingMode.None
+        Dim ListAllItems As Boolean = False
+
+        Try
+            If Not (AppState.ShowMeshNodes And Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
+
+                'Draw borings
+                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, AppState.ShowMeshNodes, ListAllItems, Project3D.Legend)
+
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        'Draw soil layers
+        If Not Project3D.DesignSections(nSection).UseCustomLineMode Then
+            Try
+
+
+                SummaryTableBuilder.DrawLayers(g, MyWidth, MyHeight, Project3D.DesignSections(nSectionD).Stages(iStage), dsProj, dsData, Me.HitIndex, Me.HitColumn, Project3D.DesignSections(nSectionD).BoringIndex, LegendsOnSide, MyLegendStartY, Project3D.DesignSections(nSectionD).UseRightWall, Project3D.DesignSections(nSectionD).ProjectInfo.Bottom, Project3D)
+
+
+            Catch ex As Exception
+
+            End Try
+        End If
+
+        Try
+            If Project3D.DesignSections(nSectionD).UseCustomLineMode Then
+                SummaryTableBuilder.DrawCustomSoilLayers(g, dsProj, iStage, Project3D.DesignSections(nSectionD), Me.HitIndex, Me.HitColumn, LegendsOnSide, MyLegendStartY)
+                SummaryTableBuilder.DrawCustomLayerLines(g, Project3D.DesignSections(nSectionD), dsProj, Me.HitIndex, Me.HitColumn, AppState.TitleFont)
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If Not (AppState.ShowMeshNodes And Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
+                'Draw borings
+                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, AppState.ShowMeshNodes, ListAllItems, Project3D.Legend)
+
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        'draw cpt
+        Try
+            If Project3D.DesignSections(AppState.SelectedLoadCase).CPTindex >= 0 Then
+                Dim CPTrqdPosition As Integer = 0
+                Dim dSoilLayerLegendOffset As Double = (Project3D.DesignSections(nSectionD).Anchors3(0).XCoordinate() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
+                If dSoilLayerLegendOffset < 91 Then CPTrqdPosition = 290
+                If CptAnalysis.UseLegacyFormat Then
+                    Project3D.CptSoundings(Project3D.DesignSections(nSectionD).CPTindex).DrawSBTNgraph(g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CPTrqdPosition += 379
+                End If
+
+                If AppState.MemberFlags(260) Then
+                    Project3D.CptSoundings(Project3D.DesignSections(nSectionD).CPTindex).Draw_qtgraph(g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CPTrqdPosition += 379
+                End If
+
+                If AppState.MemberFlags(173) Then
+                    Project3D.CptSoundings(Project3D.DesignSections(nSectionD).CPTindex).Draw_fsgraph(g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CPTrqdPosition += 379
+                End If
+
+                If AppState.MemberFlags(261) Then
+                    Project3D.CptSoundings(Project3D.DesignSections(nSectionD).CPTindex).Draw_u2graph(g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                End If
+
+            End If
+        Catch ex As Exception
+
+        End Try
+
+
+        'Draw SPT
+        Try
+            If AppState.MemberFlags(80) Or AppState.HasUnsavedChanges Then
+
+                Dim DrawSPT As Boolean = False
+                'Determine if any options was selected which requires the soil SPT table
+                If Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.Soil_EstimateE_FromSPT Then
+                    DrawSPT = True
+                End If
+                If Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.Soil_EstimateSu_FromSPT Then
+                    DrawSPT = True
+                End If
+
+                If Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.SoilFrictionFromSPT > 0 Then
+                    DrawSPT = True
+                End If
+                If Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.BearingCapEquation = 2 Then
+                    DrawSPT = True
+                End If
+                If Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.BearingCapEquation = 7 AndAlso Project3D.SptBorings(Project3D.DesignSections(nSectionD).SPTindex).IsTexasCone Then
+                    DrawSPT = True
+                End If
+                If DrawSPT = True Or AppState.HasUnsavedChanges Then
+                    If Project3D.DesignSections(nSectionD).SPTindex >= 0 Then
+                        Dim SPTrqdPosition As Integer = 0
+                        Dim dSoilLayerLegendOffset As Double = (Project3D.DesignSections(nSectionD).Anchors3(0).XCoordinate() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
+                        If dSoilLayerLegendOffset < 91 Then SPTrqdPosition = 290
+                        Project3D.SptBorings(Project3D.DesignSections(nSectionD).SPTindex).DrawSPTgraph(g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, Project3D.DesignSections(nSectionD), SPTrqdPosition)
+                        If Project3D.SptBorings(Project3D.DesignSections(nSectionD).SPTindex).MaxRQD() > 8 Then Project3D.SptBorings(Project3D.DesignSections(nSectionD).SPTindex).DrawRQDgraph(g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, Project3D.DesignSections(nSectionD), SPTrqdPosition + 54)
+
+
+                    End If
+                End If
+            End If
+        Catch ex As Exception
+
+        End Try
+
+
+        'Draw the stage surface
+        Try
+            SummaryTableBuilder.DrawStageSurface(g, Me.HitIndex, Me.HitColumn, Project3D.DesignSections(nSectionD).Stages(iStage), dsData, dsProj, Project3D.DesignSections(nSectionD), SoilCodeFont)
+        Catch ex As Exception
+
+        End Try
+
+
+        'draw groundwater grid data
+        If Project3D.DesignSections(nSection).IsCalculated AndAlso (Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic And AppState.MemberFlags(25)) Then
+            Try
+                FlowBoundaryHelpers.DrawGroundWaterGrid(g, Project3D.DesignSections(nSection).Stages(iStage).ReferenceFactors, dsProj, dsData, Me.HitIndex, Me.HitColumn)
+            Catch ex As Exception
+
+            End Try
+
+        End If
+
+        'draw groundwater table
+        Try
+            FlowBoundaryHelpers.DrawGroundWaterTable(g, Project3D.DesignSections(nSectionD).Stages(iStage).WaterData, Project3D.DesignSections(nSectionD).Stages(iStage), iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, True, Project3D.DesignSections(nSectionCur).ProjectInfo.Left, Project3D.DesignSections(nSectionCur).ProjectInfo.Right, LegendsOnSide, MyLegendStartY, SoilCodeFont)
+        Catch ex As Exception
+
+        End Try
+
+        'draw waves
+        Try
+            SupportDrawingModule.BoringSectionRenderer.DrawWaves(g, Project3D.DesignSections(nSectionD).Stages(iStage).WaterData, Project3D.DesignSections(nSectionD).Stages(iStage), Me.HitIndex, Me.HitColumn, dsProj, dsData, False, 8, 8, SoilCodeFont, Project3D.DesignSections(nSectionCur), Me.DetectionOffsetX, Me.DetectionOffsetY)
+        Catch ex As Exception
+
+        End Try
+        g.SmoothingMode = SmoothingMode.AntiAlias
+
+
+        'draw surcharges
+
+        Try
+            SummaryTableBuilder.DrawSurcharges(g, Project3D.DesignSections(nSectionD).Surcharges, Project3D.DesignSections(nSectionD).Stages(), iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScaleX, Project3D.DesignSections(nSectionD), LegendsOnSide, MyLoadLegendY, GeneralLegendFont)
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            SummaryTableBuilder.DrawLineLoads(g, Project3D.DesignSections(nSectionD).LineLoads, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, LegendsOnSide, MyLoadLegendY, GeneralLegendFont)
+        Catch ex As Exception
+
+        End Try
+
+
+        'Draw deep foundation
+        Dim WhichStageToDrawU As Integer = 0
+        Dim MyDSsectionIndex As Integer = nSectionD
+        Try
+            If Project3D.DesignSections(nSection).IsCalculated And Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then MyDSsectionIndex = nSection
+        Catch ex As Exception
+
+        End Try
+        Dim MyStartX As Double = Project3D.DesignSections(nSection).ViewY - Project3D.DesignSections(nSection).ViewWidth / 22
+        Dim myendx As Double = Project3D.DesignSections(nSection).ViewY + Project3D.DesignSections(nSection).ViewWidth / 22
+
+
+        Try
+
+
+            DrawLegendsOnSide = False
+            ResultLegendsOnSide = False
+
+            If AppState.MemberFlags(71) Then
+                If Project3D.DesignSections(nSection).IsCalculated And Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
+                    MyDSsectionIndex = nSection
+                    DrawLegendsOnSide = True
+                    ResultLegendsOnSide = True
+                    If AppState.IsMetric Then WhichStageToDrawU = 1
+                    If AppState.IsSolving Then WhichStageToDrawU = 2
+                End If
+            End If
+
+
+
+            If Project3D.DesignSections(nSection).DeepFNDanalysisMode = 0 Then
+                SummaryTableBuilder.DrawPileSupports(g, Project3D.DesignSections(MyDSsectionIndex).Anchors3, dsProj, dsData, Me.HitIndex, Me.HitColumn, Me._marginTop, iStage, LegendsOnSide, MyLegendStartY, DrawLegendsOnSide, WhichStageToDrawU, GeneralLegendFont, Project3D.DesignSections(nSection))
+            Else
+                SummaryTableBuilder.DrawPileCaps(g, Project3D.DesignSections(MyDSsectionIndex).Footings, dsProj, dsData, Me.HitIndex, Me.HitColumn, Me._marginTop, iStage, LegendsOnSide, MyLegendStartY, DrawLegendsOnSide, WhichStageToDrawU, GeneralLegendFont, Project3D.DesignSections(nSection), True, MyStartX, myendx)
+            End If
+
+        Catch ex As Exception
+
+        End Try
+
+        If AppState.ShowCentroids Or AppState.ShowAnnotations Or AppState.ShowDimensionLines Then
+            If Project3D.DesignSections(nSection).IsCalculated And Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
+                MyDSsectionIndex = nSection
+            End If
+        End If
+
+        'draw pile loads
+        If Project3D.DesignSections(nSection).DeepFNDanalysisMode = 0 Then
+            Try
+                If Project3D.DesignSections(nSectionD).Anchors3.Count <> 0 Then
+                    Dim LoadDirection As Boolean = Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.DetermineLoadDirection(iStage, Project3D.DesignSections(MyDSsectionIndex), Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results, CodeTables.IsPileVisible, CodeTables.IsPileHidden)
+                    Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.Draw(g, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Pile, LoadDirection, UsePrintPageSetup, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
+                    Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Calculation.Draw(g, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Pile, LoadDirection, UsePrintPageSetup)
+                    Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.DrawMoment(g, iStage, dsProj.XScale, dsProj.YScale, Me.HitIndex, Me.HitColumn, dsData, Me.DetectionScale, SoilCodeFont)
+                End If
+            Catch ex As Exception
+
+            End Try
+        End If
+
+        'draw lateral load analysis
+        If Project3D.DesignSections(nSection).DeepFNDanalysisMode = 0 Then
+            Dim LateralAnalysisResultMyWidth As Integer = 0
+            Dim LateralAnalysisResultX As Integer = 0
+            Dim LateralAnalysisResultWidth As Integer = 0
+
+            Try
+                Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).SetGraphPositionsFromRight(Project3D.DesignSections(MyDSsectionIndex), dsProj, LateralAnalysisResultX, LateralAnalysisResultWidth, AppState.MemberFlags)
+            Catch ex As Exception
+
+            End Try
+
+            'Draw DepthCap graph
+            Try
+                If AppState.MemberFlags(74) And Project3D.DesignSections(MyDSsectionIndex).IsCalculated Then
+                    If Project3D.DesignSections(MyDSsectionIndex).Stages(0).GeneralInfo.PerformDepthAnalysis Then
+                        'axial transfer
+                        LateralAnalysisResultMyWidth = 290
+
+                        Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).DrawDepthCapGraph(iStage, g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultX, dsProj, Project3D.DesignSections(nSectionD))
+                    End If
+                End If
+            Catch ex As Exception
+
+            End Try
+
+            'draw torque graph
+            Try
+                If AppState.MemberFlags(257) And Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).IsHelical() AndAlso Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.UseTorque Then
+                    Dim MyIntendedGraphWidth As Integer = LateralAnalysisResultX + LateralAnalysisResultWidth
+                    Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.DrawTorqueGraph(iStage, g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultWidth, dsProj, Project3D.DesignSections(nSectionD), AppState.MemberFlags(37), 0, MyIntendedGraphWidth, Project3D.DesignSections(nSectionD).Anchors3(0))
+                End If
+            Catch ex As Exception
+
+            End Try
+
+            'settlements
+            Try
+                If AppState.MemberFlags(70) And Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso Project3D.DesignSections(MyDSsectionIndex).Stages(iStage).GeneralInfo.PerformSettlementAnalysis Then
+
+                    Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).DrawSettlementPY_Graph(iStage, g, Project3D.DesignSections(MyDSsectionIndex).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultX, dsProj, Project3D.DesignSections(nSectionD), 41, LateralAnalysisResultMyWidth)
+                End If
+            Catch ex As Exception
+
+            End Try
+
+
+            'Show degrees of unity
+            If Project3D.DesignSections(nSection).IsCalculated And Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
+                Try
+
+
+                    If AppState.ShowCentroids Or ResultLegendsOnSide Or AppState.ShowAnnotations Or AppState.ShowDimensionLines Then
+
+                        MyDegOfUnitySummary = ("Design Summary")
+                        If AppState.ShowCentroids Then MyDegOfUnitySummary = ("Latest Analysis")
+                        If AppState.ShowAnnotations Then MyDegOfUnitySummary = ("DCR Analysis")
+                        If AppState.ShowDimensionLines Then MyDegOfUnitySummary = ("ASD Factor of Saftey")
+                        FlowBoundaryHelpers.DrawShadeMeasureWithInterColorUpperLimit1(g, MyGWlegendPosition.X, MyGWlegendPosition.Y, 26, 1083, Project3D.DesignSections(nSection).MaxDemand, MyDegOfUnitySummary, 5, SoilCodeFont)
+
+                        If Not DrawPrintBorder Then
+                            MyGWlegendPosition.X += MyLegendStepX
+                        Else
+                            MyGWlegendPosition.Y += MyLegendStepY
+                        End If
+                        MyLegendHeight += 1
+
+                    End If
+                Catch ex As Exception
+
+                End Try
+
+            End If
+
+
+            'Draw lateral analysis results
+            Try
+                If Project3D.DesignSections(nSection).IsCalculated And Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
+
+                    Project3D.DesignSections(nSection).DrawLateralAnalysisResults(g, iStage, Project3D.DesignSections(nSection).Anchors3(0), AppState.MemberFlags, dsProj, Me.HitIndex, Me.HitColumn, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
+
+                End If
+            Catch ex As Exception
+
+            End Try
+        End If
+
+        'Draw pile cap analysis Results
+        If Project3D.DesignSections(nSection).DeepFNDanalysisMode = 1 Then
+            Dim dLineLoadDrawingScaleForCaps As Double = MyStartX
+            Dim dLineLoadDrawingScaleForCaps2 As Double = myendx
+            LateralPileDrawing.DrawingSettings.DrawLateralAnalysisResultsPileCaps(g, iStage, AppState.MemberFlags, dsProj, Me.HitIndex, Me.HitColumn, 26, 25, Project3D.DesignSections(nSection), dLineLoadDrawingScaleForCaps, dLineLoadDrawingScaleForCaps2, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
+
+            If Project3D.DesignSections(nSection).IsCalculated Then
+                Try
+
+                    Dim DrawingLegendWidth As Double = 160 'the width necessary to draw the legend
+                    'get the maximum width for the maxmom and maxshear
+                    If Project3D.DesignSections(nSection).Footings.Count > 0 Then DrawingLegendWidth = Math.Max(DrawingLegendWidth, 22 * Project3D.DesignSections(nSection).Footings(0).Thickness)
+                    Dim ColorLegendPositionX As Double = 0
+                    Dim ColorLegendPositionY As Double = 0
+                    Dim caplegendwidth As Double = Project3D.DesignSections(nSection).ReturnResultDrawScalePileCaps(AppState.ActiveLayer, DrawingLegendWidth, ColorLegendPositionX, ColorLegendPositionY)
+                    Dim ColorLegendIntervalY As Double = 40 * (dLineLoadDrawingScaleForCaps + dLineLoadDrawingScaleForCaps2)
+
+                    Dim dActLegendPosY As Integer
+
+
+                    For Each F As FootingModule.Footing In Project3D.DesignSections(nSection).Footings
+                        dActLegendPosY = Me.HitColumn + (dsProj.Ymax - F.BaseElevation - F.Thickness / 22) * dsProj.YScale
+                        If AppState.ActiveLayer = 19 Then dActLegendPosY = Me.HitColumn + (dsProj.Ymax - F.BaseElevation) * dsProj.YScale
+                        F.DrawCapResults2Dsection(iStage, ColorLegendIntervalY, g, Me.HitIndex, Me.HitColumn, dsProj, AppState.ShowMeshLines, AppState.ActiveLayer, caplegendwidth, dActLegendPosY)
+
+                    Next
+
+                Catch ex As Exception
+
+                End Try
+            End If
+        End If
+
+        'resize any legends to the right according to how many spaces aare available in the right
+        If MyLegendHeight >= 0 Then
+            If Not DrawPrintBorder Then
+                MySoilLayerLegendY = MyGWlegendPosition.Y + 307
+            End If
+        End If
+
+        'draw the legend for the general assumption table
+        Try
+            If AppState.ShowHingeSymbols = True Then
+                SummaryTableBuilder.Draw_GeneralAssumptionTableOnSide(g, iStage, Project3D.DesignSections(nSection), MySoilLayerLegendPosition.X, MySoilLayerLegendY, MySoilLayerLegendWidth, MySoilLayerLegendHeight, GeneralLegendFont, SideTableFont, True, Color.Yellow)
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        'draw the legend for the soil code table
+        Try
+            If Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True And Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = False Then
+                MySoilLayerLegendY += 5
+
+
+                SummaryTableBuilder.Draw_SoilCodeTableOnSide(g, SoilCodeDefaults.Columns(Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Index), Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Case, MySoilLayerLegendPosition.X, MySoilLayerLegendY, 45, MySoilLayerLegendHeight, GeneralLegendFont, SideTableFont, True, Color.Yellow, Project3D.DesignSections(nSectionCur), iStage)
+
+                MySoilLayerLegendY += (MySoilLayerLegendHeight + 7) * 66 + 42
+            End If
+
+
+            If Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes Then
+                Dim MyUserCodeCount As Integer = 0
+                For c As Integer = 0 To Project3D.DesignSections(nSection).Stages(iStage).MultCode.Count - 1
+                    If Project3D.DesignSections(nSection).Stages(iStage).Mult_Codes(c) Then MyUserCodeCount += 1
+                Next
+                MySoilLayerLegendY += 5
+
+
+                SummaryTableBuilder.Draw_UserSoilCodeTableOnSide(g, Project3D.DesignSections(nSection).Stages(iStage).MultCode, SoilCodeDefaults.ColumnList, MySoilLayerLegendPosition.X, MySoilLayerLegendY, 44, MySoilLayerLegendHeight, GeneralLegendFont, SideTableFont, True, Color.Yellow, Project3D.DesignSections(nSectionCur))
+                MySoilLayerLegendY += ((MySoilLayerLegendHeight + 7) * 66 + 42)
+            End If
+
+        Catch ex As Exception
+
+        End Try
+
+        'draw table of soil properties
+        Try
+            If Project3D.DesignSections(nSectionD).UseCustomLineMode Then
+
+                If AppState.HasUnsavedChanges AndAlso Not (Project3D.DesignSections(nSectionD).Stages(iStage).IsCalculated And AppState.ShowProgress) Then
+                    Dim CustomSoilLineTableX = Me.HitIndex + 42
+                    Dim CustomSoilLineTableY = Me.HitColumn + 21
+                    Select Case Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition
+                        Case 1
+                            CustomSoilLineTableX = Me.HitIndex + (dsData.Right - dsData.Left) * dsProj.XScale - 85
+                        Case 2
+                            CustomSoilLineTableX = Me.HitIndex + (dsData.Right - dsData.Left) * dsProj.XScale - 85
+                            CustomSoilLineTableY = Me.HitColumn + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
+                        Case 3
+                            CustomSoilLineTableY = Me.HitColumn + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
+                    End Select
+                    Project3D.DesignSections(nSectionD).SurfaceLines(0).DrawSoilPropertyTable(g, Project3D.DesignSections(nSectionD), iStage, CustomSoilLineTableX, CustomSoilLineTableY, Project3D.DesignSections(nSectionD).ProjectInfo, dsProj, SoilCodeFont, Color.Yellow, Project3D.Legend)
+
+                End If
+            Else
+                If AppState.HasUnsavedChanges And Not (Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition < 0) Then
+                    Dim CustomSoilLineTableX = Me.HitIndex + 45
+                    Dim CustomSoilLineTableY = Me.HitColumn + 21
+                    Select Case Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition
+                        Case 0
+                            CustomSoilLineTableX = Me.HitIndex + 21
+                            CustomSoilLineTableY = Me.HitColumn - 76
+                        Case 1
+                            CustomSoilLineTableX = Me.HitIndex + (dsData.Right - dsData.Left) * dsProj.XScale - 85
+                        Case 2
+                            CustomSoilLineTableX = Me.HitIndex + (dsData.Right - dsData.Left) * dsProj.XScale - 85
+                            CustomSoilLineTableY = Me.HitColumn + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
+                        Case 3
+                            CustomSoilLineTableY = Me.HitColumn + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
+                    End Select
+                    SurfaceLineModule.DrawSoilPropertyTableBoring(g, Project3D.DesignSections(nSectionD), iStage, CustomSoilLineTableX, CustomSoilLineTableY, Project3D.DesignSections(nSectionD).ProjectInfo, dsProj, SoilCodeFont, Color.Yellow, Project3D.Borings, Project3D.Legend)
+                End If
+
+            End If
+        Catch ex As Exception
+
+        End Try
+
+
+        'draw the graph axes
+        If AppState.HasChanges Then
+            Try
+
+                GraphDrawing2.DrawGraphAxes(g, Me.HitIndex, Me.HitColumn, dsProj, GeneralLegendFont, GeneralLegendFont)
+            Catch ex As Exception
+
+            End Try
+        End If
+
+        'draw the section name on the graph, if entered
+        Try
+            If Not (Project3D.DesignSections(nSection).LinkToDesignSection) Then
+                SummaryTableBuilder.DrawSectionName(g, MyWidthAvailable, MyHeight, Me.HitIndex, Me.HitColumn, Project3D.DesignSections(nSection).Name, FontTab4)
+            Else
+                MyDegOfUnitySummary = Project3D.DesignSections(nSection).Name
+                MyDegOfUnitySummary &= " Linked to " & Project3D.DesignSections(Project3D.DesignSections(nSection).LinkIndex).Name & "."
+                SummaryTableBuilder.DrawSectionName(g, MyWidthAvailable, MyHeight, Me.HitIndex, Me.HitColumn, MyDegOfUnitySummary, FontTab4)
+
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        'draw comment about demo mode
+        If ResultsAreShown Then AppState.DrawGeneralDemoModeNote(g, dsProj, Me.HitIndex, Me.HitColumn, dsData)
+
+        'draw result legends
+        Try
+            If AppState.ShowWeldMarks Then
+                If (Project3D.DesignSections(nSection).Stages(iStage).IsCalculated And Project3D.DesignSections(nSection).IsCalculated) Then
+                    Dim DSSnapLegendListAllPermAnchors As Boolean = ListAllItems
+                    Dim DSSnapLegendOnSide_TempTable As Integer = 0
+                    If AppState.MemberFlags(74) And AppState.ShowHingeSymbols Then DSSnapLegendOnSide_TempTable = Me.Width - dsProj.XScale * (dsProj.Xmax - dsProj.Xmin) - Me.HitIndex
+                    SummaryTableBuilder.DrawDesignSectionResultLegend(g, dsProj, Me.HitIndex, Me.HitColumn, MySoilLayerLegendPosition.X, AppState.MemberFlags, AppState.GroundLayers, True, GeneralLegendFont, DSSnapLegendListAllPermAnchors, DSSnapLegendOnSide_TempTable, Project3D.DesignSections(nSection))
+                End If
+            End If
+        Catch ex As Exception
+
+        End Try
+
+
+
+        Try
+            If DeepCommandManager.IsActive("57774") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Black)
+                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If DeepCommandManager.IsActive("58633") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Black)
+                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If DeepCommandManager.IsActive("57580") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Blue)
+                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Blue)
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If DeepCommandManager.IsActive("62576") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Blue)
+                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Blue)
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If DeepCommandManager.IsActive("63196") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Black)
+                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If DeepCommandManager.IsActive("63687") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Black)
+                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If DeepCommandManager.IsActive("59834") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Red)
+                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Red)
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If DeepCommandManager.IsActive("61647") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Red)
+                TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Red)
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            DrawTemporaryItems(g, Project3D.DesignSections(nSectionD), iStage, dsProj, Me.HitIndex, Me.HitColumn, Me.DetectionScaleX, Me.DetectionScale)
+        Catch ex As Exception
+
+        End Try
+
+        'draw the selected items after everything else is done
+        'selected excavation
+        If Me._isDirty = False Then
+            Try
+                PathDetection.DrawSelectedPaths(g, Project3D.DesignSections(MyDSsectionIndex), nSection, iStage, Color.Cyan)
+            Catch ex As Exception
+
+            End Try
+        End If
+        Project3D.DesignSections(nSectionCur).IsPrecast = False
+        Me._isDirty = False
+
+
+    End Sub
+
+
+End Class

@@ -1,0 +1,3 @@
+Public Class Form_AbutmentBody
+
+End Class

@@ -1,0 +1,65 @@
+Partial Public Class Form_PierSections
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MainGroupBox As GroupBox
+    Friend WithEvents SectionTabControl As TabControl
+    Friend WithEvents GeneralTabPage As TabPage
+    Friend WithEvents DimensionsGroupBox As GroupBox
+    Friend WithEvents DimensionsLabel As Label
+    Friend WithEvents CircleHeightTextBox As TextBox
+    Friend WithEvents HeightLabel As Label
+    Friend WithEvents Diameter As TextBox
+    Friend WithEvents CircularTabPage As TabPage
+    Friend WithEvents RectangularTabPage As TabPage
+    Friend WithEvents CustomTabPage As TabPage
+    Friend WithEvents ShapeGroupBox As GroupBox
+    Friend WithEvents SectionTypeBox As ComboBox
+    Friend WithEvents SectionTypeLabel As Label
+    Friend WithEvents NameLabel As Label
+    Friend WithEvents SectionDetailsBox As TextBox
+    Friend WithEvents ListGroupBox As GroupBox
+    Friend WithEvents SectionList As ListBox
+    Friend WithEvents ButtonsGroupBox As GroupBox
+    Friend WithEvents OkButton As Button
+    Friend Shadows WithEvents CancelButton As Button
+    Friend WithEvents PropertiesGroupBox As GroupBox
+    Friend WithEvents ValuesGroupBox As GroupBox
+    Friend WithEvents OuterLongLabel As Label
+    Friend WithEvents LongitudinalBarCount As TextBox
+    Friend WithEvents DLongLabel As Label
+    Friend WithEvents DLongTextBox As TextBox
+    Friend WithEvents ConcreteChoiceBox As ComboBox
+    Friend WithEvents ConcreteLabel As Label
+    Friend WithEvents SteelChoiceBox As ComboBox
+    Friend WithEvents SteelLabel As Label
+    Friend WithEvents DeleteSectionButton As Button
+    Friend WithEvents AddSectionButton As Button
+    Friend WithEvents SectionPreview As PictureBox
+    Friend WithEvents TranLabel As Label
+    Friend WithEvents TranTextBox As TextBox
+    Friend WithEvents SLabel As Label
+    Friend WithEvents STextBox As TextBox
+    Friend WithEvents SectionInfoGroupBox As GroupBox
+    Friend WithEvents HoLabel As Label
+    Friend WithEvents DTranTextBox As TextBox
+    Friend WithEvents SValueLabel As Label
+    Friend WithEvents STextBox2 As TextBox
+    Friend WithEvents MiddleLabel As Label
+    Friend WithEvents DLongValueTextBox As TextBox
+    Friend WithEvents NyinLabel As Label
+    Friend WithEvents NyoutLabel As Label
+    Friend WithEvents InNodeY As TextBox
+    Friend WithEvents NyoutTextBox As TextBox
+    Friend WithEvents NxinLabel As Label
+    Friend WithEvents InNodeX As TextBox
+    Friend WithEvents NxoutLabel As Label
+    Friend WithEvents NxoutTextBox As TextBox
+    Friend WithEvents HyGroupBox As GroupBox
+    Friend WithEvents HyLabel As Label
+    Friend WithEvents HeightY As TextBox
+    Friend WithEvents HxLabel As Label
+    Friend WithEvents HeightX As TextBox
+    Friend WithEvents TyLabel As Label
+    Friend WithEvents ThicknessY As TextBox
+    Friend WithEvents TyUnitLabel As Label
+End Class

@@ -1,0 +1,640 @@
+Imports System.Drawing.Drawing2D
+
+Partial Module GraphDrawing2
+    Public Sub Draw_NewSingleArrayMarkerGraph(ByRef er As Graphics, ByRef aqv() As Double, ByRef aqw() As Double _
+                                        , ByRef uzai As Double _
+                                        , ByRef px As GraphSettings, ByRef py As SeriesStyle _
+                                        , ByRef vzafu As Double, ByRef vzaec As Double, ByVal Xcoord0 As Double, ByVal Ycoord0 As Double _
+                                        , ByRef bmsigndetection As Boolean, ByRef massa As String, ByRef brushtext As Brush, ByRef bAbs As Boolean _
+                                        , ByRef pz As GraphSettings, ByRef xfir As Integer, ByRef fontDraw As Font, ByRef q5 As Integer, ByRef q7 As Integer)
+
+        Dim pseudopen As New Pen(Color.Black)
+        Dim p3 As Pen = py.LinePen
+        p3.Width = Math.Max(p3.Width, BinaryResources.GetFloat(0))
+        Dim pseudobrush As New SolidBrush(Color.Black)
+        Dim ll As Integer, j As Integer, k As Integer, k1 As Integer, k2 As Integer, l0 As Integer, l1 As Integer
+        Dim x2 As Integer
+        Dim y2 As Integer
+        Dim pseudobrush2 As New SolidBrush(Color.Black)
+
+        x2 = 0
+        y2 = 0
+
+        Dim xp As Double
+        Dim yp As Double
+        xp = px.XScale
+        yp = px.YScale
+        Dim integpenline As Pen = New Pen(py.LineColor)
+        integpenline.Width = BinaryResources.GetFloat(0)
+        integpenline.DashStyle = py.LinePen.DashStyle
+
+        Dim pos_posm As Integer
+        Dim pos_negm As Integer
+        Dim massp As Double
+        Dim massn As Double
+        Dim masstextoFin As String
+        Dim slash As String
+
+        If px.DrawCurve Then
+            ll = aqw.GetUpperBound(BinaryResources.GetInt(1))
+
+            'Search for the positive maximum and the negative minimum
+            If bmsigndetection Then
+                massp = BinaryResources.GetDouble(8)
+                massn = BinaryResources.GetDouble(8)
+                pos_negm = BinaryResources.GetInt(1)
+                pos_posm = BinaryResources.GetInt(1)
+
+                For j = BinaryResources.GetInt(1) To ll 'changed ll -1 to ll
+                    If aqv(j) > massp Then
+                        massp = aqv(j)
+                        pos_posm = j
+                    End If
+                    If aqv(j) < massn Then
+                        massn = aqv(j)
+                        pos_negm = j
+                    End If
+                Next
+            End If
+            massp = massp / uzai
+            massn = massn / uzai
+
+            y2 = Math.Round(Xcoord0 + (vzaec - px.Xmin) * xp)
+            If pz.HasCustomPosition Then y2 = pz.CustomPosition.X
+
+            Try
+                l1 = y2
+                k2 = x2
+                If py.LineWidth > BinaryResources.GetInt(1) Then
+                    For j = BinaryResources.GetInt(1) To ll 'changed ll-1 to ll
+                        l1 = Math.Round(y2 + aqv(j) / uzai * vzafu)
+                        k2 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        DrawMarkGR(er, q7, q7, l1, k2, py)
+                    Next j
+                End If
+
+
+                If bmsigndetection Then
+                    slash = massa
+                    l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(pos_negm)) * yp)
+                    l1 = Math.Round(y2 + aqv(pos_negm) / uzai * vzafu)
+                    If aqv(pos_negm) < BinaryResources.GetDouble(8) Then
+                        masstextoFin = (Math.Round(aqv(pos_negm) / uzai, xfir)) & "" & slash
+                        If pos_negm = 0 Then l0 = l0 - BinaryResources.GetInt(18)
+                        If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(pos_negm) / uzai, xfir))) & "" & slash
+
+                        xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                        er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                    End If
+
+                    l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(pos_posm)) * yp)
+                    l1 = Math.Round(y2 + aqv(pos_posm) / uzai * vzafu)
+                    If aqv(pos_posm) > BinaryResources.GetDouble(8) Then
+                        If pos_posm = 0 Then l0 = l0 - BinaryResources.GetInt(18)
+                        If vzafu >= BinaryResources.GetDouble(8) Then
+                            er.DrawString(Math.Round(aqv(pos_posm) / uzai, xfir) & "" & slash, fontDraw, (CType(pseudobrush, Brush)), CSng(l1 + BinaryResources.GetInt(21)), CSng(l0 - BinaryResources.GetInt(18)))
+                        Else
+                            masstextoFin = (Math.Round(aqv(pos_posm) / uzai, xfir)) & "" & slash
+                            xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                            er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                        End If
+                    End If
+
+                    For j = BinaryResources.GetInt(1) To ll - BinaryResources.GetInt(0)
+                        k = j + BinaryResources.GetInt(0)
+                        If Math.Round(aqw(j), BinaryResources.GetInt(16)) = Math.Round(aqw(k), BinaryResources.GetInt(16)) Then
+                            If Not aqv(j) = aqv(k) Then
+                                l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                                l1 = Math.Round(y2 + aqv(j) / uzai * vzafu)
+
+                                If Not aqv(j) = BinaryResources.GetDouble(8) And Not j = pos_posm And Not j = pos_negm Then
+                                    masstextoFin = (Math.Round(aqv(j) / uzai, xfir)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(j) / uzai, xfir))) & "" & slash
+
+                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                                    If aqv(j) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(26)))
+                                End If
+
+                                l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(k)) * yp)
+                                l1 = Math.Round(y2 + aqv(k) / uzai * vzafu + BinaryResources.GetDouble(43))
+
+                                If Not aqv(k) = BinaryResources.GetDouble(8) And Not k = pos_posm And Not k = pos_negm Then
+                                    masstextoFin = (Math.Round(aqv(k) / uzai, xfir)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(k) / uzai, xfir))) & "" & slash
+
+                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                                    If aqv(k) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 + BinaryResources.GetInt(2)))
+                                End If
+                            End If
+                        End If
+                    Next
+                End If
+            Catch ex As Exception
+
+            End Try
+
+
+        Else
+            'vertical
+
+            Try
+                ll = aqw.GetUpperBound(BinaryResources.GetInt(1))
+
+                'Search for the positive maximum and the negative minimum
+                If bmsigndetection Then
+                    massp = BinaryResources.GetDouble(8)
+                    massn = BinaryResources.GetDouble(8)
+                    pos_negm = BinaryResources.GetInt(1)
+                    pos_posm = BinaryResources.GetInt(1)
+                    For j = BinaryResources.GetInt(1) To ll 'changed ll-1 to ll because later in the routine is referred to j+1
+                        If aqv(j) > massp Then
+                            massp = aqv(j)
+                            pos_posm = j
+                        End If
+                        If aqv(j) < massn Then
+                            massn = aqv(j)
+                            pos_negm = j
+                        End If
+                    Next
+                End If
+                massp = massp / uzai
+                massn = massn / uzai
+
+                If py.LineWidth > BinaryResources.GetInt(1) Then
+                    For j = BinaryResources.GetInt(1) To ll 'changed ll -1 to ll
+                        l1 = Math.Round(y2 + aqv(j) / uzai * vzafu)
+                        k2 = Math.Round(Ycoord0 + (aqw(j) - px.Ymin) * yp)
+                        DrawMarkGR(er, q7, q7, l1, k2, py)
+                    Next j
+                End If
+
+
+                If bmsigndetection Then
+                    slash = massa
+
+                    l0 = Math.Round(Ycoord0 + (aqw(pos_negm) - px.Ymin) * yp)
+                    l1 = Math.Round(y2 + aqv(pos_negm) / uzai * vzafu)
+                    If aqv(pos_negm) < BinaryResources.GetDouble(8) Then
+                        masstextoFin = (Math.Round(aqv(pos_negm) / uzai, xfir)) & "" & slash
+                        If pos_negm = 0 Then l0 = l0 - BinaryResources.GetInt(18)
+                        If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(pos_negm) / uzai, xfir))) & "" & slash
+
+                        xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                        er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                    End If
+
+                    l0 = Math.Round(Ycoord0 + (aqw(pos_posm) - px.Ymin) * yp)
+                    l1 = Math.Round(y2 + aqv(pos_posm) / uzai * vzafu)
+                    If aqv(pos_posm) > BinaryResources.GetDouble(8) Then
+                        If pos_posm = 0 Then l0 = l0 - BinaryResources.GetInt(18)
+                        If vzafu >= BinaryResources.GetDouble(8) Then
+                            er.DrawString(Math.Round(aqv(pos_posm) / uzai, xfir) & "" & slash, fontDraw, (CType(pseudobrush, Brush)), CSng(l1 + BinaryResources.GetInt(21)), CSng(l0 - BinaryResources.GetInt(18)))
+                        Else
+                            masstextoFin = (Math.Round(aqv(pos_posm) / uzai, xfir)) & "" & slash
+                            xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                            er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                        End If
+                    End If
+
+                    For j = BinaryResources.GetInt(1) To ll - BinaryResources.GetInt(0)
+                        k = j + BinaryResources.GetInt(0)
+                        If Math.Round(aqw(j), BinaryResources.GetInt(16)) = Math.Round(aqw(k), BinaryResources.GetInt(16)) Then
+                            If Not aqv(j) = aqv(k) Then
+                                l0 = Math.Round(Ycoord0 + (aqw(j) - px.Ymin) * yp)
+                                l1 = Math.Round(y2 + aqv(j) / uzai * vzafu)
+
+                                If Not aqv(j) = BinaryResources.GetDouble(8) And Not j = pos_posm And Not j = pos_negm Then
+                                    masstextoFin = (Math.Round(aqv(j) / uzai, xfir)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(j) / uzai, xfir))) & "" & slash
+
+
+                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                                    If aqv(j) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(26)))
+                                End If
+
+                                l0 = Math.Round(Ycoord0 + (aqw(k) - px.Ymin) * yp)
+                                l1 = Math.Round(y2 + aqv(k) / uzai * vzafu + BinaryResources.GetDouble(43))
+
+                                If Not aqv(k) = BinaryResources.GetDouble(8) And Not k = pos_posm And Not k = pos_negm Then
+                                    masstextoFin = (Math.Round(aqv(k) / uzai, xfir)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(k) / uzai, xfir))) & "" & slash
+
+                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                                    If aqv(k) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 + BinaryResources.GetInt(2)))
+                                End If
+                            End If
+                        End If
+
+                    Next j
+                End If
+
+            Catch ex As Exception
+            End Try
+
+        End If
+
+    End Sub
+    Public Sub Draw_NewSinglePointGraph(ByRef er As Graphics, ByVal aa As Integer, ByRef aqv(,) As Double, ByRef aqw() As Double _
+                                        , ByRef uzai As Double _
+                                        , ByRef px As GraphSettings, ByRef py As SeriesStyle _
+                                        , ByRef vzafu As Double, ByRef vzaec As Double, ByVal Xcoord0 As Double, ByVal Ycoord0 As Double _
+                                        , ByRef bmsigndetection As Boolean, ByRef massa As String, ByRef jq As Integer, ByRef o As Brush _
+                                        , ByRef bAbs As Boolean _
+                                        , ByRef pz As GraphSettings, ByRef xfir As Integer, ByRef klog2d(,) As Double, ByRef klog1nd(,) As Double, ByRef fontDraw As Font)
+
+
+        Dim pseudopen As New Pen(Color.Black)
+        Dim pseudobrush As New SolidBrush(Color.Black)
+        Dim ll As Integer, j As Integer, k As Integer, k2 As Integer, l0 As Integer, l1 As Integer, l2 As Integer, x2 As Integer
+        Dim y2 As Integer
+        Dim pseudobrush2 As New SolidBrush(Color.Black)
+        Dim xp As Double
+        Dim yp As Double
+        xp = px.XScale
+        yp = px.YScale
+
+        Dim pos_posm As Integer
+        Dim pos_negm As Integer
+        Dim massp As Double
+        Dim massn As Double
+        Dim masstextoFin As String
+        Dim slash As String
+
+        Dim integpenline As Pen = New Pen(py.LineColor)
+        integpenline.Width = BinaryResources.GetFloat(0)
+
+        Dim parrayfill As GraphicsPath = New Drawing2D.GraphicsPath
+        Dim ArrayfillNeg As GraphicsPath = New Drawing2D.GraphicsPath
+        Dim ArrayfillPos As GraphicsPath = New Drawing2D.GraphicsPath
+        Dim SxpartialPath As GraphicsPath = New Drawing2D.GraphicsPath
+
+        If px.DrawCurve Then
+            'Horizontal
+            ll = aqw.GetUpperBound(BinaryResources.GetInt(1))
+            'Search for the positive maximum and the negative minimum
+            If bmsigndetection Then
+                massp = BinaryResources.GetDouble(8)
+                massn = BinaryResources.GetDouble(8)
+                pos_negm = BinaryResources.GetInt(1)
+                pos_posm = BinaryResources.GetInt(1)
+
+                For j = BinaryResources.GetInt(1) To ll
+                    If aqv(j, aa) > massp Then
+                        massp = aqv(j, aa)
+                        pos_posm = j
+                    End If
+                    If aqv(j, aa) < massn Then
+                        massn = aqv(j, aa)
+                        pos_negm = j
+                    End If
+                Next
+            End If
+
+            y2 = Math.Round(Xcoord0 + (vzaec - px.Xmin) * xp)
+            If pz.HasCustomPosition Then y2 = pz.CustomPosition.X
+            'Drawing of the 1-D upper line
+            parrayfill.Reset() 'initialization of the array
+
+            Try
+                l1 = y2
+                k2 = x2
+
+                j = BinaryResources.GetInt(1)
+
+                k2 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                l1 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+
+                j = BinaryResources.GetInt(0)
+                l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                l2 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+
+                parrayfill.AddLine(l1, k2, l2, l0)
+
+                For j = BinaryResources.GetInt(0) To ll
+                    l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                    l2 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+
+                    parrayfill.AddLine(l1, k2, l2, l0)
+
+                    l1 = l2
+                    k2 = l0
+                Next j
+
+                'Draws the graph in the specified mode
+                If Not py.FillArea Then
+                    jq = BinaryResources.GetInt(1)
+                ElseIf Not (jq = BinaryResources.GetInt(2)) Then
+                    If py.ShowSymbols Then
+                        jq = BinaryResources.GetInt(3)
+                    Else
+                        jq = BinaryResources.GetInt(0)
+                    End If
+                End If
+
+                Select Case jq
+
+                    Case 0
+                        'only lines
+                        j = ll
+                        k2 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        l1 = y2
+
+                        j = BinaryResources.GetInt(1)
+                        l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        l2 = y2
+
+                        er.DrawLine(integpenline, l1, k2, l2, l0)
+
+                        er.DrawPath(py.LinePen, parrayfill)
+
+                    Case 1
+                        ArrayfillNeg = parrayfill
+                        j = ll
+                        l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        l2 = y2
+                        ArrayfillNeg.AddLine(l1, k2, l2, l0)
+
+                        l1 = l2
+                        k2 = l0
+
+                        j = BinaryResources.GetInt(1)
+                        l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        l2 = y2
+
+                        ArrayfillNeg.AddLine(l1, k2, l2, l0)
+
+                        ArrayfillNeg.CloseFigure()
+
+                        er.FillPath(o, ArrayfillNeg)
+
+                        er.DrawLine(integpenline, l1, k2, l2, l0)
+
+                    Case 2
+                        'positive + line
+                        ArrayfillPos.AddPath(parrayfill, BinaryResources.GetInt(1) <> 0)
+
+                        j = ll
+                        l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        l2 = y2
+                        ArrayfillPos.AddLine(l1, k2, l2, l0)
+
+                        l1 = l2
+                        k2 = l0
+
+                        j = BinaryResources.GetInt(1)
+                        l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        l2 = y2
+
+                        ArrayfillPos.AddLine(l1, k2, l2, l0)
+
+                        ArrayfillPos.CloseFigure()
+
+                        er.FillPath(o, ArrayfillPos)
+
+                        er.DrawPath(py.LinePen, parrayfill)
+
+                        er.DrawLine(integpenline, l1, k2, l2, l0)
+                    Case 3
+                        'Fill of sections based on normal stress or Sx
+                        Dim pfila2 As SolidBrush = New SolidBrush(Color.Blue)
+
+                        Dim kcolorin As Double
+
+                        For j = BinaryResources.GetInt(0) To ll ' changed ll-1 to ll
+                            kcolorin = BinaryResources.GetDouble(85)
+                            Try
+                                If aqv(j, aa) >= BinaryResources.GetDouble(8) Then
+                                    If klog1nd(j, aa) = BinaryResources.GetDouble(8) Then Throw New Exception
+                                    kcolorin = Math.Abs(aqv(j, aa) / klog1nd(j, aa))
+                                Else
+                                    If klog2d(j, aa) = BinaryResources.GetDouble(8) Then Throw New Exception
+                                    kcolorin = Math.Abs(aqv(j, aa) / klog2d(j, aa))
+                                End If
+                            Catch ex As Exception
+                                If aqv(j, aa) = BinaryResources.GetDouble(8) Then
+                                    kcolorin = BinaryResources.GetDouble(8)
+                                Else
+                                    kcolorin = BinaryResources.GetDouble(85)
+                                End If
+                            End Try
+                            SxpartialPath.Reset()
+                            l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j - BinaryResources.GetInt(0))) * yp)
+                            k2 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                            l2 = Math.Round(y2 + aqv(j - BinaryResources.GetInt(0), aa) / uzai * vzafu)
+                            l1 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+                            SxpartialPath.AddLine(y2, l0, l2, l0)
+                            SxpartialPath.AddLine(l2, l0, l1, k2)
+                            SxpartialPath.AddLine(l1, k2, y2, k2)
+
+                            SxpartialPath.CloseFigure()
+                            pfila2.Color = UnitConversions.interpolatedColor(kcolorin)
+                            er.FillPath(pfila2, SxpartialPath)
+                        Next j
+                End Select
+                'end of main draw
+
+                'Draws arrows at regular intervals along the graph
+                If py.ShowBars Then
+                    Dim hpix As Double
+                    hpix = Math.Abs((aqw(BinaryResources.GetInt(1)) - aqw(ll)) * xp)
+                    k = Math.Round(hpix / BinaryResources.GetDouble(195))
+                    If k < 1 Then k = 1
+                    k = Math.Round(ll / k)
+                    If k < 1 Then k = 1
+
+                    If Not (py.Smooth = True) Then
+                        For j = ll To BinaryResources.GetInt(1) Step -k
+                            If Math.Abs(aqv(j, aa) * vzafu) > BinaryResources.GetDouble(95) Then
+                                l1 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                                l2 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+                                Draw_Arrow_FromToGR(er, BinaryResources.GetInt(21), BinaryResources.GetInt(21), l2, l1, y2, l1, "", BinaryResources.GetInt(1) <> 0, py.LinePen.Color, fontDraw)
+
+                            End If
+                        Next
+                    Else
+                        For j = BinaryResources.GetInt(1) To ll Step k
+                            If Math.Abs(aqv(j, aa) * vzafu) > BinaryResources.GetDouble(95) Then
+                                l1 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                                l2 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+                                Draw_Arrow_FromToGR(er, BinaryResources.GetInt(21), BinaryResources.GetInt(21), y2, l1, l2, l1, "", BinaryResources.GetInt(1) <> 0, py.LinePen.Color, fontDraw)
+                            End If
+                        Next
+                    End If
+
+                End If
+
+                'It draws the marks in every point
+                If py.LineWidth > BinaryResources.GetInt(1) Then
+                    For j = BinaryResources.GetInt(1) To ll ' ll-1 to ll
+                        l2 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+                        l1 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                        DrawMarkGR(er, py.MarkerSize, py.MarkerSize, l2, l1, py)
+                    Next j
+                End If
+
+                If bmsigndetection Then
+                    slash = massa
+
+                    l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(pos_negm)) * yp)
+                    l1 = Math.Round(y2 + aqv(pos_negm, aa) / uzai * vzafu)
+                    If aqv(pos_negm, aa) < BinaryResources.GetDouble(8) Then
+                        masstextoFin = (Math.Round(aqv(pos_negm, aa) / uzai, xfir)) & "" & slash
+                        If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(pos_negm, aa) / uzai, xfir))) & "" & slash
+                        xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                        er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                    End If
+
+                    l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(pos_posm)) * yp)
+                    l1 = Math.Round(y2 + aqv(pos_posm, aa) / uzai * vzafu)
+                    If aqv(pos_posm, aa) > BinaryResources.GetDouble(8) Then
+                        If vzafu >= BinaryResources.GetDouble(8) Then
+                            er.DrawString(Math.Round(aqv(pos_posm, aa) / uzai, xfir) & "" & slash, fontDraw, (CType(pseudobrush, Brush)), CSng(l1 + BinaryResources.GetInt(21)), CSng(l0 - BinaryResources.GetInt(18)))
+                        Else
+                            masstextoFin = (Math.Round(aqv(pos_posm, aa) / uzai, xfir)) & "" & slash
+                            xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                            er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                        End If
+                    End If
+
+                    For j = BinaryResources.GetInt(1) To ll - BinaryResources.GetInt(0)
+                        k = j + BinaryResources.GetInt(0)
+                        If Math.Round(aqw(j), BinaryResources.GetInt(16)) = Math.Round(aqw(k), BinaryResources.GetInt(16)) Then
+                            If Not aqv(j, aa) = aqv(k, aa) Then
+                                l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(j)) * yp)
+                                l1 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+
+                                If Not aqv(j, aa) = BinaryResources.GetDouble(8) And Not j = pos_posm And Not j = pos_negm Then
+                                    masstextoFin = (Math.Round(aqv(j, aa) / uzai, xfir)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(j, aa) / uzai, xfir))) & "" & slash
+                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                                    If aqv(j, aa) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(26)))
+                                End If
+
+                                l0 = Math.Round(Ycoord0 + (px.Ymax - aqw(k)) * yp)
+                                l1 = Math.Round(y2 + aqv(k, aa) / uzai * vzafu + BinaryResources.GetDouble(43))
+
+                                If Not aqv(k, aa) = BinaryResources.GetDouble(8) And Not k = pos_posm And Not k = pos_negm Then
+                                    masstextoFin = (Math.Round(aqv(k, aa) / uzai, xfir)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(k, aa) / uzai, xfir))) & "" & slash
+                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                                    If aqv(k, aa) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 + BinaryResources.GetInt(2)))
+                                End If
+                            End If
+                        End If
+
+                    Next j
+                End If
+
+            Catch ex As Exception
+            End Try
+
+        Else
+            'vertical
+            Try
+                ll = aqw.GetUpperBound(BinaryResources.GetInt(1))
+                'Search for the positive maximum and the negative minimum
+                If bmsigndetection Then
+                    massp = BinaryResources.GetDouble(8)
+                    massn = BinaryResources.GetDouble(8)
+                    pos_negm = BinaryResources.GetInt(1)
+                    pos_posm = BinaryResources.GetInt(1)
+
+                    For j = BinaryResources.GetInt(1) To ll 'changed ll-1 to ll because later in the routine is referred to j+1
+                        If aqv(j, aa) > massp Then
+                            massp = aqv(j, aa)
+                            pos_posm = j
+                        End If
+                        If aqv(j, aa) < massn Then
+                            massn = aqv(j, aa)
+                            pos_negm = j
+                        End If
+                    Next
+                End If
+
+
+                'Drawing of the 1-D upper line
+                parrayfill.Reset()
+                If py.LineWidth > BinaryResources.GetInt(1) Then
+                    For j = BinaryResources.GetInt(1) To ll 'changed ll -1 to ll
+                        l2 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+                        l1 = Math.Round(Ycoord0 + (aqw(j) - px.Ymin) * yp)
+                        DrawMarkGR(er, py.MarkerSize, py.MarkerSize, l2, l1, py)
+                    Next j
+                End If
+
+
+                If bmsigndetection Then
+
+                    slash = massa
+
+                    l0 = Math.Round(Ycoord0 + (aqw(pos_negm) - px.Ymin) * yp)
+                    l1 = Math.Round(y2 + aqv(pos_negm, aa) / uzai * vzafu)
+                    If aqv(pos_negm, aa) < BinaryResources.GetDouble(8) Then
+                        masstextoFin = (Math.Round(aqv(pos_negm, aa) / uzai, xfir)) & "" & slash
+                        If pos_negm = 0 Then l0 = l0 - BinaryResources.GetInt(18)
+                        If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(pos_negm, aa) / uzai, xfir))) & "" & slash
+
+                        xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                        er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                    End If
+
+                    l0 = Math.Round(Ycoord0 + (aqw(pos_posm) - px.Ymin) * yp)
+                    l1 = Math.Round(y2 + aqv(pos_posm, aa) / uzai * vzafu)
+                    If aqv(pos_posm, aa) > BinaryResources.GetDouble(8) Then
+                        If pos_posm = 0 Then l0 = l0 - BinaryResources.GetInt(18)
+                        If vzafu >= BinaryResources.GetDouble(8) Then
+                            er.DrawString(Math.Round(aqv(pos_posm, aa) / uzai, xfir) & "" & slash, fontDraw, (CType(pseudobrush, Brush)), CSng(l1 + BinaryResources.GetInt(21)), CSng(l0 - BinaryResources.GetInt(18)))
+                        Else
+                            masstextoFin = (Math.Round(aqv(pos_posm, aa) / uzai, xfir)) & "" & slash
+
+                            xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                            er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(18)))
+                        End If
+                    End If
+
+                    For j = BinaryResources.GetInt(1) To ll - BinaryResources.GetInt(0)
+                        k = j + BinaryResources.GetInt(0)
+                        If Math.Round(aqw(j), BinaryResources.GetInt(16)) = Math.Round(aqw(k), BinaryResources.GetInt(16)) Then
+                            If Not aqv(j, aa) = aqv(k, aa) Then
+                                l0 = Math.Round(Ycoord0 + (aqw(j) - px.Ymin) * yp)
+                                l1 = Math.Round(y2 + aqv(j, aa) / uzai * vzafu)
+
+                                If Not aqv(j, aa) = BinaryResources.GetDouble(8) And Not j = pos_posm And Not j = pos_negm Then
+                                    masstextoFin = (Math.Round(aqv(j, aa) / uzai, xfir)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(j, aa) / uzai, xfir))) & "" & slash
+
+                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                                    If aqv(j, aa) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 - BinaryResources.GetInt(26)))
+                                End If
+
+                                l0 = Math.Round(Ycoord0 + (aqw(k) - px.Ymin) * yp)
+                                l1 = Math.Round(y2 + aqv(k, aa) / uzai * vzafu + BinaryResources.GetDouble(43))
+
+                                If Not aqv(k, aa) = BinaryResources.GetDouble(8) And Not k = pos_posm And Not k = pos_negm Then
+                                    masstextoFin = (Math.Round(aqv(k, aa) / uzai, xfir)) & "" & slash
+                                    If bAbs = True Then masstextoFin = (Math.Abs(Math.Round(aqv(k, aa) / uzai, xfir))) & "" & slash
+
+                                    xp = er.MeasureString(CStr(masstextoFin), fontDraw).Width
+                                    If aqv(k, aa) > BinaryResources.GetDouble(8) Then xp = BinaryResources.GetDouble(1653)
+                                    er.DrawString(CStr(masstextoFin), fontDraw, (CType(pseudobrush, Brush)), CSng(l1 - BinaryResources.GetInt(16) - xp), CSng(l0 + BinaryResources.GetInt(2)))
+                                End If
+                            End If
+                        End If
+
+                    Next j
+                End If
+
+
+            Catch ex As Exception
+            End Try
+        End If
+
+    End Sub
+End Module

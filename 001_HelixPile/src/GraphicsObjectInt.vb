@@ -1,0 +1,425 @@
+Imports OpenTK.Graphics.OpenGL
+Imports HelixPile.NumericConstants
+
+Public Class GraphicsObjectInt
+    Public Const Quadrendering As Integer = 0
+    Public Const Trianglerendering As Integer = 1
+    Public renderingStyle As Integer = GetInt(1)
+
+
+    Public vertices() As Single
+    Public colors() As Single
+    Public indices() As Integer
+    Public normals() As Single
+
+    Public Wirecolors() As Single
+    Public Wireindices() As Integer
+    Public Wirevertices() As Single
+    Public texcoords() As Single
+    Public PlotGraphicsType As Integer = GetInt(1)
+    Public Sub createPolyLine(ByRef xp() As Double, ByRef yp() As Double, ByRef zp() As Double, ByRef color As System.Drawing.Color)
+        renderingStyle = GetInt(0)
+
+        ReDim Wirevertices(GetInt(2) * xp.Count - GetInt(0))
+
+        ReDim Wirecolors(GetInt(2) * xp.Count - GetInt(0))
+
+        ReDim Wireindices(GetInt(3) * (xp.Count - GetInt(0)) - GetInt(0))
+
+        For i = GetInt(1) To xp.Count - GetInt(0)
+            Wirevertices(GetInt(2) * i + GetInt(1)) = xp(i)
+            Wirevertices(GetInt(2) * i + GetInt(0)) = yp(i)
+            Wirevertices(GetInt(2) * i + GetInt(3)) = zp(i)
+        Next
+
+        For i As Integer = GetInt(1) To xp.Count - GetInt(3)
+            Wireindices(GetInt(3) * i + GetInt(1)) = i
+            Wireindices(GetInt(3) * i + GetInt(0)) = i + GetInt(0)
+        Next
+
+        For i As Integer = GetInt(1) To xp.Count - GetInt(0)
+            Wirecolors(GetInt(2) * i + GetInt(1)) = color.R / GetDouble(669)
+            Wirecolors(GetInt(2) * i + GetInt(0)) = color.G / GetDouble(669)
+            Wirecolors(GetInt(2) * i + GetInt(3)) = color.B / GetDouble(669)
+        Next
+    End Sub
+    Public Sub createBox(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef R As Double)
+        ReDim vertices(GetInt(70) - 1)
+        ReDim Wirevertices(GetInt(70) - 1)
+        ReDim colors(GetInt(70) - 1)
+        ReDim texcoords(GetInt(27) - 1)
+
+        vertices(GetInt(1)) = x - R / GetDouble(11)
+        vertices(GetInt(0)) = y - R / GetDouble(11)
+        vertices(GetInt(3)) = z - R / GetDouble(11)
+        Wirevertices(GetInt(1)) = x - R / GetDouble(11)
+        Wirevertices(GetInt(0)) = y - R / GetDouble(11)
+        Wirevertices(GetInt(3)) = z - R / GetDouble(11)
+
+        vertices(GetInt(2)) = x + R / GetDouble(11)
+        vertices(GetInt(15)) = y - R / GetDouble(11)
+        vertices(GetInt(16)) = z - R / GetDouble(11)
+        Wirevertices(GetInt(2)) = x + R / GetDouble(11)
+        Wirevertices(GetInt(15)) = y - R / GetDouble(11)
+        Wirevertices(GetInt(16)) = z - R / GetDouble(11)
+
+        vertices(GetInt(17)) = x + R / GetDouble(11)
+        vertices(GetInt(18)) = y + R / GetDouble(11)
+        vertices(GetInt(19)) = z - R / GetDouble(11)
+        Wirevertices(GetInt(17)) = x + R / GetDouble(11)
+        Wirevertices(GetInt(18)) = y + R / GetDouble(11)
+        Wirevertices(GetInt(19)) = z - R / GetDouble(11)
+
+        vertices(GetInt(20)) = x - R / GetDouble(11)
+        vertices(GetInt(21)) = y + R / GetDouble(11)
+        vertices(GetInt(22)) = z - R / GetDouble(11)
+        Wirevertices(GetInt(20)) = x - R / GetDouble(11)
+        Wirevertices(GetInt(21)) = y + R / GetDouble(11)
+        Wirevertices(GetInt(22)) = z - R / GetDouble(11)
+
+        vertices(GetInt(23)) = x - R / GetDouble(11)
+        vertices(GetInt(24)) = y - R / GetDouble(11)
+        vertices(GetInt(25)) = z + R / GetDouble(11)
+        Wirevertices(GetInt(23)) = x - R / GetDouble(11)
+        Wirevertices(GetInt(24)) = y - R / GetDouble(11)
+        Wirevertices(GetInt(25)) = z + R / GetDouble(11)
+
+        vertices(GetInt(26)) = x + R / GetDouble(11)
+        vertices(GetInt(27)) = y - R / GetDouble(11)
+        vertices(GetInt(28)) = z + R / GetDouble(11)
+        Wirevertices(GetInt(26)) = x + R / GetDouble(11)
+        Wirevertices(GetInt(27)) = y - R / GetDouble(11)
+        Wirevertices(GetInt(28)) = z + R / GetDouble(11)
+
+
+        vertices(GetInt(14)) = x + R / GetDouble(11)
+        vertices(GetInt(66)) = y + R / GetDouble(11)
+        vertices(GetInt(42)) = z + R / GetDouble(11)
+        Wirevertices(GetInt(14)) = x + R / GetDouble(11)
+        Wirevertices(GetInt(66)) = y + R / GetDouble(11)
+        Wirevertices(GetInt(42)) = z + R / GetDouble(11)
+
+        vertices(GetInt(67)) = x - R / GetDouble(11)
+        vertices(GetInt(68)) = y + R / GetDouble(11)
+        vertices(GetInt(69)) = z + R / GetDouble(11)
+        Wirevertices(GetInt(67)) = x - R / GetDouble(11)
+        Wirevertices(GetInt(68)) = y + R / GetDouble(11)
+        Wirevertices(GetInt(69)) = z + R / GetDouble(11)
+
+
+        Dim k As Integer = GetInt(1)
+        Dim t As Integer = GetInt(1)
+        Dim i As Integer = GetInt(1)
+        Dim j As Double
+        Do
+            Dim Color As System.Drawing.Color = Drawing.Color.SaddleBrown
+            colors(k) = Color.R / GetDouble(669)
+            colors(k + GetInt(0)) = Color.G / GetDouble(669)
+            colors(k + GetInt(3)) = Color.B / GetDouble(669)
+
+            texcoords(t) = Math.Min(Math.Max(j, GetDouble(241)), GetDouble(478))
+            texcoords(t + GetInt(0)) = GetSingle(0)
+            k = k + GetInt(2)
+            t = t + GetInt(3)
+            i = i + GetInt(0)
+        Loop While i <= GetInt(18)
+
+
+        ReDim indices(GetInt(70) - 1)
+        k = GetInt(1)
+        indices(k) = GetInt(1)
+        indices(k + GetInt(0)) = GetInt(0)
+        indices(k + GetInt(3)) = GetInt(3)
+        indices(k + GetInt(2)) = GetInt(2)
+        indices(k + GetInt(15)) = GetInt(15)
+        indices(k + GetInt(16)) = GetInt(16)
+        indices(k + GetInt(17)) = GetInt(17)
+        indices(k + GetInt(18)) = GetInt(18)
+        indices(k + GetInt(19)) = GetInt(1)
+        indices(k + GetInt(20)) = GetInt(0)
+        indices(k + GetInt(21)) = GetInt(16)
+        indices(k + GetInt(22)) = GetInt(15)
+        indices(k + GetInt(23)) = GetInt(0)
+        indices(k + GetInt(24)) = GetInt(3)
+        indices(k + GetInt(25)) = GetInt(17)
+        indices(k + GetInt(26)) = GetInt(16)
+        indices(k + GetInt(27)) = GetInt(3)
+        indices(k + GetInt(28)) = GetInt(2)
+        indices(k + GetInt(14)) = GetInt(18)
+        indices(k + GetInt(66)) = GetInt(17)
+        indices(k + GetInt(42)) = GetInt(2)
+        indices(k + GetInt(67)) = GetInt(1)
+        indices(k + GetInt(68)) = GetInt(15)
+        indices(k + GetInt(69)) = GetInt(18)
+
+
+        ReDim Wirecolors(GetInt(70) - 1)
+        ReDim Wireindices(GetInt(70) - 1)
+        k = GetInt(1)
+        Wireindices(k) = GetInt(1)
+        Wireindices(k + GetInt(0)) = GetInt(0)
+        Wireindices(k + GetInt(3)) = GetInt(0)
+        Wireindices(k + GetInt(2)) = GetInt(3)
+        Wireindices(k + GetInt(15)) = GetInt(3)
+        Wireindices(k + GetInt(16)) = GetInt(2)
+        Wireindices(k + GetInt(17)) = GetInt(2)
+        Wireindices(k + GetInt(18)) = GetInt(1)
+        Wireindices(k + GetInt(19)) = GetInt(15)
+        Wireindices(k + GetInt(20)) = GetInt(16)
+        Wireindices(k + GetInt(21)) = GetInt(16)
+        Wireindices(k + GetInt(22)) = GetInt(17)
+        Wireindices(k + GetInt(23)) = GetInt(17)
+        Wireindices(k + GetInt(24)) = GetInt(18)
+        Wireindices(k + GetInt(25)) = GetInt(18)
+        Wireindices(k + GetInt(26)) = GetInt(15)
+        Wireindices(k + GetInt(27)) = GetInt(1)
+        Wireindices(k + GetInt(28)) = GetInt(15)
+        Wireindices(k + GetInt(14)) = GetInt(0)
+        Wireindices(k + GetInt(66)) = GetInt(16)
+        Wireindices(k + GetInt(42)) = GetInt(3)
+        Wireindices(k + GetInt(67)) = GetInt(17)
+        Wireindices(k + GetInt(68)) = GetInt(2)
+        Wireindices(k + GetInt(69)) = GetInt(18)
+    End Sub
+
+    Public Sub createPerimeter(ByRef xp() As Double, ByRef yp() As Double, ByRef zp() As Double, ByRef color As System.Drawing.Color)
+        renderingStyle = GetInt(0)
+
+        ReDim Wirevertices(GetInt(2) * xp.Count - GetInt(0))
+        ReDim Wirecolors(GetInt(2) * xp.Count - GetInt(0))
+        ReDim Wireindices(GetInt(3) * xp.Count - GetInt(0))
+
+        For i = GetInt(1) To xp.Count - GetInt(0)
+            Wirevertices(GetInt(2) * i + GetInt(1)) = xp(i)
+            Wirevertices(GetInt(2) * i + GetInt(0)) = yp(i)
+            Wirevertices(GetInt(2) * i + GetInt(3)) = zp(i)
+        Next
+
+        For i As Integer = GetInt(1) To xp.Count - GetInt(3)
+            Wireindices(GetInt(3) * i + GetInt(1)) = i
+            Wireindices(GetInt(3) * i + GetInt(0)) = i + GetInt(0)
+        Next
+        Wireindices(GetInt(3) * xp.Count - GetInt(3)) = xp.Count - GetInt(0)
+        Wireindices(GetInt(3) * xp.Count - GetInt(0)) = GetInt(1)
+        For i As Integer = GetInt(1) To xp.Count - GetInt(0)
+            Wirecolors(GetInt(2) * i + GetInt(1)) = color.R / GetDouble(669)
+            Wirecolors(GetInt(2) * i + GetInt(0)) = color.G / GetDouble(669)
+            Wirecolors(GetInt(2) * i + GetInt(3)) = color.B / GetDouble(669)
+
+        Next
+    End Sub
+
+    Public Sub drawGraphics()
+        If IsNothing(indices) Then Exit Sub
+        If renderingStyle = Quadrendering Then
+            GL.VertexPointer(GetInt(2), VertexPointerType.Float, GetInt(1), vertices)
+            GL.ColorPointer(GetInt(2), ColorPointerType.Float, GetInt(1), colors)
+
+            GL.DrawElements(BeginMode.Quads, indices.GetUpperBound(GetInt(1)) + GetInt(0), DrawElementsType.UnsignedInt, indices)
+        ElseIf renderingStyle = GetInt(0) Then
+            GL.VertexPointer(GetInt(2), VertexPointerType.Float, GetInt(1), vertices)
+            GL.ColorPointer(GetInt(2), ColorPointerType.Float, GetInt(1), colors)
+
+            GL.DrawElements(BeginMode.Triangles, indices.GetUpperBound(GetInt(1)) + GetInt(0), DrawElementsType.UnsignedInt, indices)
+
+        End If
+
+    End Sub
+    Public Sub drawGraphicsLight()
+
+        GL.EnableClientState(ArrayCap.VertexArray)
+        If renderingStyle = Quadrendering Then
+            GL.VertexPointer(GetInt(2), VertexPointerType.Float, GetInt(1), vertices)
+            GL.ColorPointer(GetInt(2), ColorPointerType.Float, GetInt(1), colors)
+            GL.NormalPointer(NormalPointerType.Float, GetInt(1), normals)
+            GL.DrawElements(BeginMode.Quads, indices.GetUpperBound(GetInt(1)) + GetInt(0), DrawElementsType.UnsignedInt, indices)
+
+
+        ElseIf renderingStyle = GetInt(0) Then
+            GL.VertexPointer(GetInt(2), VertexPointerType.Float, GetInt(1), vertices)
+            GL.ColorPointer(GetInt(2), ColorPointerType.Float, GetInt(1), colors)
+            GL.NormalPointer(NormalPointerType.Float, GetInt(1), normals)
+            GL.DrawElements(BeginMode.Triangles, indices.GetUpperBound(GetInt(1)) + GetInt(0), DrawElementsType.UnsignedInt, indices)
+
+        End If
+        GL.DisableClientState(ArrayCap.VertexArray)
+
+    End Sub
+    Public Sub drawGraphicsLightOpacity(ByVal a)
+
+        GL.EnableClientState(ArrayCap.VertexArray)
+        Dim NewColors((colors.GetUpperBound(GetInt(1)) + GetInt(0)) * GetInt(15) / GetDouble(43) - GetDouble(9)) As Single
+        Dim counter As Integer = GetInt(1)
+        For i As Integer = GetInt(1) To (colors.GetUpperBound(GetInt(1)) + GetInt(0)) / GetDouble(43) - GetDouble(9)
+            NewColors(counter) = colors(GetInt(2) * i)
+            NewColors(counter + GetInt(0)) = colors(GetInt(2) * i + GetInt(0))
+            NewColors(counter + GetInt(3)) = colors(GetInt(2) * i + GetInt(3))
+            NewColors(counter + GetInt(2)) = a
+            counter = counter + GetInt(15)
+        Next
+
+        If renderingStyle = Quadrendering Then
+            GL.VertexPointer(GetInt(2), VertexPointerType.Float, GetInt(1), vertices)
+            GL.ColorPointer(GetInt(15), ColorPointerType.Float, GetInt(1), NewColors)
+            GL.NormalPointer(NormalPointerType.Float, GetInt(1), normals)
+            GL.DrawElements(BeginMode.Quads, indices.GetUpperBound(GetInt(1)) + GetInt(0), DrawElementsType.UnsignedInt, indices)
+
+        ElseIf renderingStyle = GetInt(0) Then
+            GL.VertexPointer(GetInt(2), VertexPointerType.Float, GetInt(1), vertices)
+            GL.ColorPointer(GetInt(15), ColorPointerType.Float, GetInt(1), NewColors)
+            GL.NormalPointer(NormalPointerType.Float, GetInt(1), normals)
+            GL.DrawElements(BeginMode.Triangles, indices.GetUpperBound(GetInt(1)) + GetInt(0), DrawElementsType.UnsignedInt, indices)
+
+        End If
+        GL.DisableClientState(ArrayCap.VertexArray)
+
+    End Sub
+    Public Sub drawgraphicsAuto()
+        If PlotGraphicsType = 0 Then
+            drawGraphicsOpacity(GetInt(0))
+
+        ElseIf PlotGraphicsType = GetInt(0) Then
+            GL.EnableClientState(ArrayCap.TextureCoordArray)
+            drawGraphicsTexture(GetInt(0))
+            GL.DisableClientState(ArrayCap.TextureCoordArray)
+        End If
+    End Sub
+    Public Sub drawGraphicsOpacity(ByVal a)
+        If IsNothing(indices) Then Exit Sub
+        Dim NewColors((colors.GetUpperBound(GetInt(1)) + GetInt(0)) * GetInt(15) / GetDouble(43) - GetDouble(9)) As Single
+        Dim counter As Integer = GetInt(1)
+
+        For i As Integer = GetInt(1) To (colors.GetUpperBound(GetInt(1)) + GetInt(0)) / GetDouble(43) - GetDouble(9)
+            NewColors(counter) = colors(GetInt(2) * i)
+            NewColors(counter + GetInt(0)) = colors(GetInt(2) * i + GetInt(0))
+            NewColors(counter + GetInt(3)) = colors(GetInt(2) * i + GetInt(3))
+            NewColors(counter + GetInt(2)) = a
+            counter = counter + GetInt(15)
+        Next
+
+        If renderingStyle = Quadrendering Then
+            GL.VertexPointer(GetInt(2), VertexPointerType.Float, GetInt(1), vertices)
+            GL.ColorPointer(GetInt(15), ColorPointerType.Float, GetInt(1), NewColors)
+
+            GL.DrawElements(BeginMode.Quads, indices.GetUpperBound(GetInt(1)) + GetInt(0), DrawElementsType.UnsignedInt, indices)
+            Exit Sub
+
+
+        ElseIf renderingStyle = GetInt(0) Then
+            GL.VertexPointer(GetInt(2), VertexPointerType.Float, GetInt(1), vertices)
+            GL.ColorPointer(GetInt(15), ColorPointerType.Float, GetInt(1), NewColors)
+
+            GL.DrawElements(BeginMode.Triangles, indices.GetUpperBound(GetInt(1)) + GetInt(0), DrawElementsType.UnsignedInt, indices)
+
+        End If
+
+    End Sub
+    Public Sub drawGraphicsTexture(ByVal a)
+        If IsNothing(indices) Then Exit Sub
+        Dim NewColors((colors.GetUpperBound(GetInt(1)) + GetInt(0)) * GetInt(15) / GetDouble(43) - GetDouble(9)) As Single
+        Dim counter As Integer = GetInt(1)
+
+        For i As Integer = GetInt(1) To (colors.GetUpperBound(GetInt(1)) + GetInt(0)) / GetDouble(43) - GetDouble(9)
+            NewColors(counter) = colors(GetInt(2) * i)
+            NewColors(counter + GetInt(0)) = colors(GetInt(2) * i + GetInt(0))
+            NewColors(counter + GetInt(3)) = colors(GetInt(2) * i + GetInt(3))
+            NewColors(counter + GetInt(2)) = a
+            counter = counter + GetInt(15)
+        Next
+        GL.Enable(EnableCap.Texture2D)
+        GL.BindTexture(TextureTarget.Texture2D, GetInt(3))
+        If renderingStyle = Quadrendering Then
+            GL.VertexPointer(GetInt(2), VertexPointerType.Float, GetInt(1), vertices)
+            GL.ColorPointer(GetInt(15), ColorPointerType.Float, GetInt(1), NewColors)
+            If Not IsNothing(texcoords) Then
+                GL.TexCoordPointer(GetInt(3), TexCoordPointerType.Float, GetInt(1), texcoords)
+            End If
+            GL.DrawElements(BeginMode.Quads, indices.GetUpperBound(GetInt(1)) + GetInt(0), DrawElementsType.UnsignedInt, indices)
+
+
+        ElseIf renderingStyle = GetInt(0) Then
+            GL.VertexPointer(GetInt(2), VertexPointerType.Float, GetInt(1), vertices)
+            GL.ColorPointer(GetInt(15), ColorPointerType.Float, GetInt(1), NewColors)
+            If Not IsNothing(texcoords) Then
+                GL.TexCoordPointer(GetInt(3), TexCoordPointerType.Float, GetInt(1), texcoords)
+            End If
+            GL.DrawElements(BeginMode.Triangles, indices.GetUpperBound(GetInt(1)) + GetInt(0), DrawElementsType.UnsignedInt, indices)
+
+        End If
+        GL.Disable(EnableCap.Texture2D)
+    End Sub
+    Public Sub drawWire(ByVal camera)
+        If IsNothing(Wireindices) Then Exit Sub
+        Dim A(vertices.GetUpperBound(GetInt(1))) As Single
+        For i As Integer = GetInt(1) To ((vertices.GetUpperBound(GetInt(1)) + GetInt(0)) / GetDouble(43) - GetDouble(9))
+            A(GetInt(2) * i) = vertices(GetInt(2) * i) + GetDouble(240) * (camera.x - vertices(GetInt(2) * i))
+            A(GetInt(2) * i + GetInt(0)) = vertices(GetInt(2) * i + GetInt(0)) + GetDouble(240) * (camera.y - vertices(GetInt(2) * i + GetInt(0)))
+            A(GetInt(2) * i + GetInt(3)) = vertices(GetInt(2) * i + GetInt(3)) + GetDouble(240) * (camera.z - vertices(GetInt(2) * i + GetInt(3)))
+        Next
+
+        GL.VertexPointer(GetInt(2), VertexPointerType.Float, GetInt(1), A)
+        GL.ColorPointer(GetInt(2), ColorPointerType.Float, GetInt(1), Wirecolors)
+
+        GL.DrawElements(BeginMode.Lines, Wireindices.GetUpperBound(GetInt(1)) + GetInt(0), DrawElementsType.UnsignedInt, Wireindices)
+
+    End Sub
+    Public Sub drawWire()
+        If IsNothing(Wireindices) Then Exit Sub
+        GL.VertexPointer(GetInt(2), VertexPointerType.Float, GetInt(1), Wirevertices)
+        GL.ColorPointer(GetInt(2), ColorPointerType.Float, GetInt(1), Wirecolors)
+
+        GL.DrawElements(BeginMode.Lines, Wireindices.GetUpperBound(GetInt(1)) + GetInt(0), DrawElementsType.UnsignedInt, Wireindices)
+
+    End Sub
+    Public Sub drawWireOpacity(ByVal a)
+        If IsNothing(Wireindices) Then Exit Sub
+        Dim NewColors((Wirecolors.GetUpperBound(GetInt(1)) + GetInt(0)) * GetInt(15) / GetDouble(43) - GetDouble(9)) As Single
+        Dim counter As Integer = GetInt(1)
+
+        For i As Integer = GetInt(1) To (Wirecolors.GetUpperBound(GetInt(1)) + GetInt(0)) / GetDouble(43) - GetDouble(9)
+            NewColors(counter) = Wirecolors(GetInt(2) * i)
+            NewColors(counter + GetInt(0)) = Wirecolors(GetInt(2) * i + GetInt(0))
+            NewColors(counter + GetInt(3)) = Wirecolors(GetInt(2) * i + GetInt(3))
+            NewColors(counter + GetInt(2)) = a
+            counter = counter + GetInt(15)
+        Next
+
+        GL.VertexPointer(GetInt(2), VertexPointerType.Float, GetInt(1), Wirevertices)
+        GL.ColorPointer(GetInt(15), ColorPointerType.Float, GetInt(1), NewColors)
+
+        GL.DrawElements(BeginMode.Lines, Wireindices.GetUpperBound(GetInt(1)) + GetInt(0), DrawElementsType.UnsignedInt, Wireindices)
+    End Sub
+    Public Sub rotatePoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByVal xc As Double, ByVal yc As Double, ByVal zc As Double, ByVal thetax As Double, ByRef thetay As Double, ByRef thetaz As Double)
+
+        x = x - xc
+        y = y - yc
+        z = z - zc
+        Dim newx, newy, newz As Single
+        If thetaz <> GetDouble(8) Then
+            newx = x * Math.Cos(thetaz) - y * Math.Sin(thetaz)
+            newy = x * Math.Sin(thetaz) + y * Math.Cos(thetaz)
+            x = newx
+            y = newy
+        End If
+
+        If thetax <> GetDouble(8) Then
+            newy = y * Math.Cos(thetax) - z * Math.Sin(thetax)
+            newz = y * Math.Sin(thetax) + z * Math.Cos(thetax)
+            z = newz
+            y = newy
+        End If
+
+
+        If thetay <> GetDouble(8) Then
+            newz = z * Math.Cos(thetay) - x * Math.Sin(thetay)
+            newx = z * Math.Sin(thetay) + x * Math.Cos(thetay)
+            x = newx
+            z = newz
+        End If
+
+
+        x = x + xc
+        y = y + yc
+        z = z + zc
+    End Sub
+End Class

@@ -1,0 +1,1710 @@
+Partial Module LateralPileDrawing
+    Public Class GraphSettingsBundle
+        Public GraphSettings() As GraphDrawing2.GraphSettings 'store graph settings/xaxes for each foundation type
+    End Class
+    Partial Public Class DrawingSettings
+        Public Shared BaseUnitIndex As Integer = BinaryResources.GetInt(1)  'Index mypileLOAD pane
+        Public Shared UseGlobalEnvelope As Boolean
+        Public Const DirectionXX As Integer = 0, DirectionYY As Integer = 1, DirectionComb As Integer = 2 'Index for mylateralAnalysis pane
+        Public Const KindHreact As Integer = 0, KindMoment As Integer = 1, KindShear As Integer = 2, KindDisplacementX As Integer = 3, KindAxial As Integer = 4        'result type
+        Public Shared DisplayUnitIndex As Integer = BinaryResources.GetInt(1) ' Index for MyFoundationAnalysis_LoadingCasePane2
+        Public Const ResultDX As Integer = 0, ResultDY As Integer = 1, ResultComb As Integer = 2, ResultHreact As Integer = 3, ResultMoment As Integer = 4, ResultShear As Integer = 5, ResultAxial As Integer = 6 'result type for MyFoundationAnalysis_LoadingCasePane2 MOMENTS
+        Public Shared ShowLeaderLines As Boolean                                                                                      ' Draw plan dimension lines
+        Public Shared ShowStressRatios As Boolean
+        Public Shared ShowEnvelope As Boolean
+        Public Shared NoSelection As Integer = -1 'Start Value
+        Public Shared UseMetricUnits As Boolean = BinaryResources.GetInt(1) <> 0
+
+        Public Shared Sub SetGraphSettingsAndAxTypesForALlFootings(ByRef leftadj As Integer, ByRef ofoots As List(Of FootingModule.Footing), ByRef nodedrawingoptions() As Boolean, ByRef gs As List(Of GraphDrawing2.GraphSettings), ByRef xtype As List(Of Integer), ByRef rescat As Integer)
+            gs = New List(Of GraphDrawing2.GraphSettings)
+            gs.Clear()
+            xtype = New List(Of Integer)
+            xtype.Clear()
+            For i As Integer = BinaryResources.GetInt(1) To nodedrawingoptions.GetUpperBound(BinaryResources.GetInt(1))
+                If nodedrawingoptions(i) Then
+                    Select Case i
+                        Case 0, BinaryResources.GetInt(263) To BinaryResources.GetInt(263) + 1 'x-scaled results
+                            Dim gsHreact As New GraphDrawing2.GraphSettings
+                            SetGraphSettingXscaleForAllFootings(leftadj, ofoots, BinaryResources.GetInt(1), gsHreact, nodedrawingoptions, BinaryResources.GetInt(1) <> 0, rescat)
+                            xtype.Add(BinaryResources.GetInt(1))
+                            gs.Add(gsHreact)
+                        Case BinaryResources.GetInt(19)
+                            Dim gsMoment As New GraphDrawing2.GraphSettings
+                            SetGraphSettingXscaleForAllFootings(leftadj, ofoots, BinaryResources.GetInt(0), gsMoment, nodedrawingoptions, BinaryResources.GetInt(1) <> 0, rescat)
+                            xtype.Add(BinaryResources.GetInt(1))
+                            gs.Add(gsMoment)
+                        Case BinaryResources.GetInt(20)
+                            Dim gsShear As New GraphDrawing2.GraphSettings
+                            SetGraphSettingXscaleForAllFootings(leftadj, ofoots, BinaryResources.GetInt(3), gsShear, nodedrawingoptions, BinaryResources.GetInt(1) <> 0, rescat)
+                            xtype.Add(BinaryResources.GetInt(1))
+                            gs.Add(gsShear)
+                        Case BinaryResources.GetInt(21)
+                            Dim gsDisplacement As New GraphDrawing2.GraphSettings
+                            SetGraphSettingXscaleForAllFootings(leftadj, ofoots, BinaryResources.GetInt(15), gsDisplacement, nodedrawingoptions, BinaryResources.GetInt(1) <> 0, rescat)
+                            xtype.Add(BinaryResources.GetInt(1))
+                            gs.Add(gsDisplacement)
+                        Case BinaryResources.GetInt(172)
+                            Dim gsAxial As New GraphDrawing2.GraphSettings
+                            SetGraphSettingXscaleForAllFootings(leftadj, ofoots, BinaryResources.GetInt(2), gsAxial, nodedrawingoptions, BinaryResources.GetInt(1) <> 0, rescat)
+                            xtype.Add(BinaryResources.GetInt(1))
+                            gs.Add(gsAxial)
+                    End Select
+                End If
+            Next
+        End Sub
+
+        Public Shared Sub SetGraphSettingXscaleForAllFootings(ByRef leftadj As Integer, ByRef ofoots As List(Of FootingModule.Footing), ByRef choice As Integer, ByRef gs As GraphDrawing2.GraphSettings, ByRef nodedrawingoptions() As Boolean, resetmaxmin As Boolean, ByRef rescat As Integer)
+            If resetmaxmin Then
+                gs.Xmax = BinaryResources.GetDouble(8)
+                gs.Xmin = BinaryResources.GetDouble(8)
+            End If
+            Select Case choice
+                Case 0 'Hreact
+                    For Each fnd As FootingModule.Footing In ofoots
+                        For Each fpile As FootingModule.FootingPile In fnd.Piles
+                            Dim XminT As Double, XmaxT As Double
+                            ReturnMaxMinHreact(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj), rescat)
+                            gs.Xmax = Math.Max(gs.Xmax, XmaxT)
+                            gs.Xmin = Math.Max(gs.Xmin, XminT)
+                        Next
+                    Next
+                    If nodedrawingoptions(BinaryResources.GetInt(263)) Then
+                        For Each fnd As FootingModule.Footing In ofoots
+                            For Each fpile As FootingModule.FootingPile In fnd.Piles
+                                Dim XminT As Double, XmaxT As Double
+                                ReturnMaxMinUwave(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj), rescat)
+                                gs.Xmax = Math.Max(gs.Xmax, XmaxT)
+                                gs.Xmin = Math.Max(gs.Xmin, XminT)
+                            Next
+                        Next
+                    End If
+                    If nodedrawingoptions(BinaryResources.GetInt(306)) Then
+                        For Each fnd As FootingModule.Footing In ofoots
+                            For Each fpile As FootingModule.FootingPile In fnd.Piles
+                                Dim XminT As Double, XmaxT As Double
+                                ReturnMaxMinUflow(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj), rescat)
+                                gs.Xmax = Math.Max(gs.Xmax, XmaxT)
+                                gs.Xmin = Math.Max(gs.Xmin, XminT)
+                            Next
+                        Next
+                    End If
+                Case 1 'Moment
+                    For Each fnd As FootingModule.Footing In ofoots
+                        For Each fpile As FootingModule.FootingPile In fnd.Piles
+                            Dim XminT As Double, XmaxT As Double
+                            ReturnMaxMinMoment(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj), UnitConversions.ForceRecalc, rescat)
+                            gs.Xmax = Math.Max(gs.Xmax, XmaxT)
+                            gs.Xmin = Math.Max(gs.Xmin, XminT)
+                        Next
+                    Next
+                Case 2 'Shear
+                    For Each fnd As FootingModule.Footing In ofoots
+                        For Each fpile As FootingModule.FootingPile In fnd.Piles
+                            Dim XminT As Double, XmaxT As Double
+                            ReturnMaxMinShear(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj), rescat)
+                            gs.Xmax = Math.Max(gs.Xmax, XmaxT)
+                            gs.Xmin = Math.Max(gs.Xmin, XminT)
+                        Next
+                    Next
+                Case 3
+                    For Each fnd As FootingModule.Footing In ofoots
+                        For Each fpile As FootingModule.FootingPile In fnd.Piles
+                            Dim XminT As Double, XmaxT As Double
+                            ReturnMaxMinDX(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj))
+                            gs.Xmax = Math.Max(gs.Xmax, XmaxT)
+                            gs.Xmin = Math.Max(gs.Xmin, XminT)
+                        Next
+                    Next
+                Case 4
+                    For Each fnd As FootingModule.Footing In ofoots
+                        For Each fpile As FootingModule.FootingPile In fnd.Piles
+                            Dim XminT As Double, XmaxT As Double
+                            ReturnMaxMinP(leftadj, XminT, XmaxT, fpile.Element.Results.[as](leftadj), nodedrawingoptions(BinaryResources.GetInt(82)))
+                            gs.Xmax = Math.Max(gs.Xmax, XmaxT)
+                            gs.Xmin = Math.Max(gs.Xmin, XminT)
+                        Next
+                    Next
+
+            End Select
+        End Sub
+
+        Public Shared Function AdjustXaxisLimsForGraphSetting(ByRef minx As Double, ByRef maxx As Double, ByRef GraphSettingsAll As List(Of GraphDrawing2.GraphSettings), ByRef GraphSetting_Xtype As List(Of Integer), ByRef rescat As Integer) As Integer
+            Dim selectedPange As Integer = -1
+            If GraphSettingsAll Is Nothing OrElse GraphSettingsAll.Count = 0 Then Return -1
+
+            For i As Integer = BinaryResources.GetInt(1) To GraphSetting_Xtype.Count - BinaryResources.GetInt(0)
+                If GraphSetting_Xtype(i) = rescat Then
+                    selectedPange = i ' there is an xscaled max min
+                    maxx = Math.Max(maxx, GraphSettingsAll(i).Xmax)
+                    minx = Math.Min(minx, GraphSettingsAll(i).Xmin)
+                End If
+            Next
+            Return selectedPange
+        End Function
+        Public Shared Sub DrawLateralAnalysisResultsPileCaps(ByRef g As Graphics, ByRef loadcase As Integer, ByRef nodedrawingoptions() As Boolean, ByRef gs As GraphDrawing2.GraphSettings, ByRef leftadj As Integer, ByRef topadj As Integer, ByRef tmpheight As Double, ByRef tmpwidth As Double, ByRef aps As SummaryTableBuilder.DesignSection, ByRef diax As Double, ByRef diaz As Double, ByRef rescat As Integer)
+            If aps.IsCalculated Then
+                Dim gsf As New List(Of GraphDrawing2.GraphSettings)
+                Dim xtypef As New List(Of Integer)
+                SetGraphSettingsAndAxTypesForALlFootings(loadcase, aps.Footings, nodedrawingoptions, gsf, xtypef, rescat)
+                DrawLateralAnalysisResultsPileCaps(g, loadcase, nodedrawingoptions, gs, leftadj, topadj, tmpheight, tmpwidth, aps, diax, diaz, gsf, xtypef, rescat)
+            End If
+        End Sub
+
+        Public Shared Sub DrawLateralAnalysisResultsPileCaps(ByRef g As Graphics, ByRef loadcase As Integer, ByRef nodedrawingoptions() As Boolean, ByRef gs As GraphDrawing2.GraphSettings, ByRef leftadj As Integer, ByRef topadj As Integer, ByRef tmpheight As Double, ByRef tmpwidth As Double, ByRef aps As SummaryTableBuilder.DesignSection, ByRef diax As Double, ByRef diaz As Double, ByRef gsf As List(Of GraphDrawing2.GraphSettings), ByRef xtypef As List(Of Integer), ByRef rescat As Integer)
+            Dim bloaddraw As Boolean
+            'Check if design calculations are updated
+            If (aps.IsCalculated) AndAlso aps.Stages(loadcase).IsCalculated Then
+            Else
+                Exit Sub
+            End If
+
+            If aps.Footings.Count Then
+            Else
+                Exit Sub
+            End If
+
+
+            For j As Integer = BinaryResources.GetInt(1) To aps.Footings.Count - BinaryResources.GetInt(0)
+                Dim fnd As FootingModule.Footing = aps.Footings(j)
+                If fnd.IsActive(loadcase) Then
+                    bloaddraw = BinaryResources.GetInt(0) <> 0
+                    'Determine side wall coord
+                    If fnd.UseSideWalls Then
+                        DiagramsModule.ResultDiagrams.Draw_MyResults(loadcase, g, leftadj, topadj, tmpheight, aps, BinaryResources.GetInt(1) <> 0, UnitConversions.LabelFont, UnitConversions.TitleFont, nodedrawingoptions, BinaryResources.GetInt(45), diax, diaz, fnd, gs, -1)
+                    End If
+                    'Draw Footing Base
+                    DrawLateralAnalysisResultsPileCapBase(g, loadcase, nodedrawingoptions, gs, leftadj, topadj, tmpheight, tmpwidth, fnd, gsf, xtypef, diax, diaz, rescat)
+
+                End If
+            Next
+            If nodedrawingoptions(BinaryResources.GetInt(72)) And bloaddraw Then 'Axial Loading Step
+                Dim load_scale As Double = DetermineLoadDrawingScale(aps, loadcase, gs)
+                For Each fnd As FootingModule.Footing In aps.Footings 'draw forces using same scale
+                    If fnd.IsActive(loadcase) Then
+                        DrawAxialLoadReaction(g, loadcase, gs, leftadj, topadj, fnd, load_scale, diax, diaz)
+                    End If
+                Next
+
+            End If
+
+        End Sub
+        Public Shared Sub DrawLateralAnalysisResultsPileCapBase(ByRef g As Graphics, ByRef loadcase As Integer, ByRef nodedrawingoptions() As Boolean, ByRef gs As GraphDrawing2.GraphSettings, ByRef leftadj As Integer, ByRef topadj As Integer, ByRef tmpheight As Double, ByRef tmpwidth As Double, ByRef fnd As FootingModule.Footing, ByRef gsf As List(Of GraphDrawing2.GraphSettings), ByRef xtypef As List(Of Integer), ByRef diax As Double, ByRef diaz As Double, ByRef rescat As Integer)
+
+            For i As Integer = BinaryResources.GetInt(1) To fnd.Piles.Count - BinaryResources.GetInt(0)
+
+                If If(Not (fnd.Piles(i).Element.Pile.CoordY >= diax), 1, 0) = BinaryResources.GetInt(1) And If(Not (fnd.Piles(i).Element.Pile.CoordY <= diaz), 1, 0) = BinaryResources.GetInt(1) Then
+                    DrawLateralAnalysisResults(g, loadcase, nodedrawingoptions, gs, leftadj, topadj, tmpheight, tmpwidth, fnd.Piles(i).Element.Pile, fnd.Piles(i).Element.Results, gsf, xtypef, rescat)
+                End If
+
+            Next
+        End Sub
+
+        Public Shared Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef loadcase As Integer, ByRef nodedrawingoptions() As Boolean, ByRef gs As GraphDrawing2.GraphSettings, ByRef leftadj As Integer, ByRef topadj As Integer, ByRef tmpheight As Double, ByRef tmpwidth As Double, ByRef fpile As CodeTables.PileModel, ByRef apileres As PileResultCopier.PileAnalysis, ByRef gsf As List(Of GraphDrawing2.GraphSettings), ByRef xtypef As List(Of Integer), ByRef rescat As Integer)
+            Dim momentMult As Double, shearMult As Double, dispMult As Double, fxMult As Double, yadd As Double
+            Dim fxaddl As Double = BinaryResources.GetDouble(8)
+            Dim fx As Double, fxmin As Double
+            Dim md_def As Integer = BinaryResources.GetInt(1)
+
+            If UnitConversions.ShowCentroids Or UnitConversions.ShowAnnotations Then 'Draw Stress Ratio from Strength Design
+                Draw_StressRatioOnPile(g, loadcase, fpile, apileres, gs, leftadj, topadj, UnitConversions.TitleFont)
+            End If
+            If UnitConversions.ShowDimensionLines Then 'Draw Stress Ratio from Strength Design
+                Draw_StressRatioOnPileShear(g, loadcase, fpile, apileres, gs, leftadj, topadj, UnitConversions.TitleFont)
+            End If
+            'Soil Stress at Pile Cap
+            If nodedrawingoptions(BinaryResources.GetInt(71)) Then
+                Dim tempint2 As Integer = apileres.[as](loadcase).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+                Dim xtemp As Integer = leftadj + (apileres.[as](loadcase).XCoord(tempint2) - gs.Xmin) * gs.XScale
+                Dim ytemp As Integer = topadj + (gs.Ymax - apileres.[as](loadcase).ZCoord(tempint2)) * gs.YScale + BinaryResources.GetDouble(60)
+                Draw_StressRatioGEONotes(g, apileres, loadcase, fpile, xtemp, ytemp, UnitConversions.TitleFont, Brushes.Black)
+            End If
+            If nodedrawingoptions(BinaryResources.GetInt(1)) Then 'HCap
+                ReturnMaxMinHreact(loadcase, fxmin, fx, apileres.[as](loadcase), rescat)
+                AdjustXaxisLimsForGraphSetting(fxmin, fx, gsf, xtypef, BinaryResources.GetInt(1))
+                If fx - fxmin <> BinaryResources.GetDouble(8) Then
+                    fxMult = -tmpheight / (fx - fxmin)
+                Else
+                    fxMult = BinaryResources.GetDouble(3)
+                End If
+                Draw_Pile_LateralSoilReactions(g, loadcase, apileres.[as](loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(1)).l, yadd, rescat)
+                yadd += -Math.Abs(fxmin) * fxMult / gs.XScale + fxaddl
+                fxaddl = BinaryResources.GetDouble(97) / gs.XScale
+                md_def = BinaryResources.GetInt(0)
+            End If
+            If nodedrawingoptions(BinaryResources.GetInt(263)) Then 'Hwave
+                If nodedrawingoptions(BinaryResources.GetInt(1)) Then
+                    fxMult *= BinaryResources.GetDouble(3)
+                Else
+                    Dim waveMin As Double, waveMax As Double
+                    SetMaxMinWaveAndFlowPressures(nodedrawingoptions(BinaryResources.GetInt(263)), nodedrawingoptions(BinaryResources.GetInt(306)), loadcase, waveMin, waveMax, apileres, rescat)
+                    If waveMax - waveMin <> BinaryResources.GetDouble(8) Then
+                        fxMult = tmpheight / (waveMax - waveMin)
+                    Else
+                        fxMult = BinaryResources.GetDouble(9)
+                    End If
+                    fxmin = waveMin
+                    AdjustXaxisLimsForGraphSetting(waveMin, waveMax, gsf, xtypef, BinaryResources.GetInt(1))
+                End If
+                Draw_Pile_LateralWaveLoads(g, loadcase, apileres.[as](loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(263)).l, yadd, rescat)
+                yadd += -Math.Abs(fxmin) * fxMult / gs.XScale + fxaddl
+                fxaddl = BinaryResources.GetDouble(97) / gs.XScale
+                md_def = BinaryResources.GetInt(0)
+            End If
+            If nodedrawingoptions(BinaryResources.GetInt(306)) Then 'Hflow
+                If nodedrawingoptions(BinaryResources.GetInt(1)) Then
+                    fxMult *= BinaryResources.GetDouble(3)
+                Else
+                    Dim flowMin As Double, flowMax As Double
+                    SetMaxMinWaveAndFlowPressures(nodedrawingoptions(BinaryResources.GetInt(263)), nodedrawingoptions(BinaryResources.GetInt(306)), loadcase, flowMin, flowMax, apileres, rescat)
+                    If flowMax - flowMin <> BinaryResources.GetDouble(8) Then
+                        fxMult = tmpheight / (flowMax - flowMin)
+                    Else
+                        fxMult = BinaryResources.GetDouble(9)
+                    End If
+                    fxmin = flowMin
+                    AdjustXaxisLimsForGraphSetting(flowMin, flowMax, gsf, xtypef, BinaryResources.GetInt(1))
+                End If
+                Draw_Pile_LateralFlowLoads(g, loadcase, apileres.[as](loadcase), gs, fxMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(263)).l, yadd, rescat)
+                yadd += -Math.Abs(fxmin) * fxMult / gs.XScale + fxaddl
+                fxaddl = BinaryResources.GetDouble(97) / gs.XScale
+                md_def = BinaryResources.GetInt(0)
+            End If
+            'Moment
+            If nodedrawingoptions(BinaryResources.GetInt(19)) Then 'Moment
+                Dim momMin As Double, momMax As Double
+                ReturnMaxMinMoment(loadcase, momMin, momMax, apileres.[as](loadcase), UnitConversions.ForceRecalc, rescat)
+                AdjustXaxisLimsForGraphSetting(momMin, momMax, gsf, xtypef, BinaryResources.GetInt(0))
+                If momMax - momMin <> BinaryResources.GetDouble(8) Then
+                    momentMult = -tmpheight / (momMax - momMin)
+                Else
+                    momentMult = BinaryResources.GetDouble(3)
+                End If
+                If nodedrawingoptions(BinaryResources.GetInt(1)) Then
+                    yadd += Math.Abs(momMax * momentMult / gs.XScale)
+                End If
+                Draw_Pile_Moments(g, loadcase, apileres.[as](loadcase), gs, momentMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).l, yadd, rescat)
+                If UnitConversions.ForceRecalc And If(UseGlobalEnvelope, 1, 0) = BinaryResources.GetInt(1) Then
+                    Draw_PileCap_Moment(g, loadcase, apileres.[as](loadcase), gs, momentMult, leftadj, topadj, Brushes.Red, yadd, rescat)
+                End If
+                yadd += momMin * momentMult / gs.XScale
+                fxaddl = BinaryResources.GetDouble(97) / gs.XScale
+                md_def = BinaryResources.GetInt(0)
+            End If
+            'Shear
+            'top and bottom reverse
+            If nodedrawingoptions(BinaryResources.GetInt(20)) Then 'VCapTOP
+                Dim shearMin As Double, shearMax As Double
+                ReturnMaxMinShear(loadcase, shearMin, shearMax, apileres.[as](loadcase), rescat)
+                If UnitConversions.UseLiveUpdate Then
+                    shearMax = Math.Max(apileres.[as](loadcase).PYpileRES(BinaryResources.GetInt(1)).VcapTOP, shearMax)
+                    shearMin = Math.Min(-apileres.[as](loadcase).PYpileRES(BinaryResources.GetInt(1)).VcapTOP, shearMin)
+                End If
+                AdjustXaxisLimsForGraphSetting(shearMin, shearMax, gsf, xtypef, BinaryResources.GetInt(3))
+                If shearMax - shearMin <> BinaryResources.GetDouble(8) Then
+                    shearMult = -tmpheight / (shearMax - shearMin)
+                Else
+                    shearMult = BinaryResources.GetDouble(3)
+                End If
+                yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(shearMax) * shearMult / gs.XScale + fxaddl
+                Draw_Pile_Shears(g, loadcase, apileres.[as](loadcase), gs, shearMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).l, yadd, rescat)
+                yadd += shearMin * shearMult / gs.XScale
+                fxaddl = BinaryResources.GetDouble(97) / gs.XScale
+            End If
+            If nodedrawingoptions(BinaryResources.GetInt(21)) Then 'Yplane Lateral  (DY)
+                Dim dispMin As Double, dispMax As Double
+                Select Case rescat
+                    Case 0
+                        ReturnMaxMinDX(loadcase, dispMin, dispMax, apileres.[as](loadcase))
+                    Case 1
+                        ReturnMaxMinDY(loadcase, dispMin, dispMax, apileres.[as](loadcase))
+                    Case 2
+                        ReturnMaxMinComb(loadcase, dispMin, dispMax, apileres.[as](loadcase))
+                End Select
+                AdjustXaxisLimsForGraphSetting(dispMin, dispMax, gsf, xtypef, BinaryResources.GetInt(15))
+                If dispMax - dispMin <> BinaryResources.GetDouble(8) Then
+                    dispMult = -tmpheight / (dispMax - dispMin)
+                Else
+                    dispMult = BinaryResources.GetDouble(9)
+                End If
+                yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(dispMax) * dispMult / gs.XScale + fxaddl
+                Draw_Pile_LateralDisplacements(g, loadcase, apileres.[as](loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).l, yadd, rescat)
+                yadd += dispMin * dispMult / gs.XScale
+                fxaddl = BinaryResources.GetDouble(97) / gs.XScale
+                md_def = BinaryResources.GetInt(0)
+            End If
+            '(Z displacement)
+            If nodedrawingoptions(BinaryResources.GetInt(262)) Then 'DZ
+                Dim dzMin As Double, dzMax As Double
+                ReturnMaxMinDZ(loadcase, dzMin, dzMax, apileres.[as](loadcase))
+                AdjustXaxisLimsForGraphSetting(dzMin, dzMax, gsf, xtypef, BinaryResources.GetInt(15))
+                If dzMax - dzMin <> BinaryResources.GetDouble(8) Then
+                    dispMult = -tmpheight / (dzMax - dzMin)
+                Else
+                    dispMult = BinaryResources.GetDouble(9)
+                End If
+                yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(dzMax) * dispMult / gs.XScale + fxaddl
+                Draw_Pile_VerticalDisplacement(g, loadcase, apileres.[as](loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(262)).l, yadd, rescat)
+                yadd += dzMin * dispMult / gs.XScale
+                fxaddl = BinaryResources.GetDouble(97) / gs.XScale
+                md_def = BinaryResources.GetInt(0)
+            End If
+            If nodedrawingoptions(BinaryResources.GetInt(54)) Then 'Rotation displacement
+                Dim rotMin As Double, rotMax As Double
+                Select Case rescat
+                    Case 0
+                        ReturnMaxMinRX(loadcase, rotMin, rotMax, apileres.[as](loadcase))
+                    Case 1
+                        ReturnMaxMinRY(loadcase, rotMin, rotMax, apileres.[as](loadcase))
+                    Case 2
+                        ReturnMaxMinCombR(loadcase, rotMin, rotMax, apileres.[as](loadcase))
+                End Select
+                AdjustXaxisLimsForGraphSetting(rotMin, rotMax, gsf, xtypef, BinaryResources.GetInt(15))
+                If rotMax - rotMin <> BinaryResources.GetDouble(8) Then
+                    dispMult = -tmpheight / (rotMax - rotMin)
+                Else
+                    dispMult = BinaryResources.GetDouble(9)
+                End If
+                yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(rotMax) * dispMult / gs.XScale + fxaddl
+                Draw_Pile_RotationDisplacements(g, loadcase, apileres.[as](loadcase), gs, dispMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(54)).l, yadd, rescat)
+                yadd += rotMin * dispMult / gs.XScale
+                fxaddl = BinaryResources.GetDouble(97) / gs.XScale
+                md_def = BinaryResources.GetInt(0)
+            End If
+
+            If nodedrawingoptions(BinaryResources.GetInt(172)) Then 'Paxial
+                Dim axMin As Double, axMax As Double, axialMult As Double
+                ReturnMaxMinP(loadcase, axMin, axMax, apileres.[as](loadcase), nodedrawingoptions(BinaryResources.GetInt(82)))
+                AdjustXaxisLimsForGraphSetting(axMin, axMax, gsf, xtypef, BinaryResources.GetInt(2))
+                If axMax - axMin <> BinaryResources.GetDouble(8) Then
+                    axialMult = -tmpheight / (axMax - axMin)
+                Else
+                    axialMult = BinaryResources.GetDouble(9)
+                End If
+                yadd += (BinaryResources.GetInt(1) - md_def) * Math.Abs(axMax) * axialMult / gs.XScale + fxaddl
+                Draw_Pile_AxialLoadDistribution(g, loadcase, apileres.[as](loadcase), gs, axialMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(172)).l, yadd, nodedrawingoptions(BinaryResources.GetInt(82)))
+                fxaddl = BinaryResources.GetDouble(97) / gs.XScale
+                md_def = BinaryResources.GetInt(0)
+            End If
+            If nodedrawingoptions(BinaryResources.GetInt(259)) Or nodedrawingoptions(BinaryResources.GetInt(174)) Then 'Side Shear and SuOrc
+                Dim ssMin As Double, ssMax As Double, xMult As Double
+                If nodedrawingoptions(BinaryResources.GetInt(259)) Then
+                    ReturnMaxMinSideShear(loadcase, ssMin, ssMax, apileres.[as](loadcase))
+                End If
+                If nodedrawingoptions(BinaryResources.GetInt(174)) Then
+                    Dim lastmin As Double = ssMin
+                    Dim lastmax As Double = ssMax
+                    ReturnMaxMinSuOrC(loadcase, ssMin, ssMax, apileres.[as](loadcase))
+                    'keep for tendancy to limit the Scale of load values in the range of qult values
+                    ssMin = Math.Min(ssMin, lastmin)
+                    ssMax = Math.Max(ssMax, lastmax)
+                End If
+                ssMax *= BinaryResources.GetDouble(50)
+                If ssMax - ssMin <> BinaryResources.GetDouble(8) Then
+                    xMult = tmpheight / (ssMax - ssMin)
+                Else
+                    xMult = BinaryResources.GetDouble(9)
+                End If
+                yadd += fxaddl
+                If nodedrawingoptions(BinaryResources.GetInt(174)) Then Draw_Pile_SuOrC(g, loadcase, apileres.[as](loadcase), gs, xMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(174)).l, yadd)
+                If nodedrawingoptions(BinaryResources.GetInt(259)) Then Draw_Pile_SideShear(g, loadcase, apileres.[as](loadcase), gs, xMult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(259)).l, yadd)
+                yadd += Math.Abs(ssMax - ssMin) * xMult / gs.XScale
+                fxaddl = BinaryResources.GetDouble(97) / gs.XScale
+            End If
+
+
+        End Sub
+        Public Shared Sub DrawPileAndLateralResult(ByRef ga As Graphics, ByVal fpile As CylinderDrawings.PileRenderer, ByRef gs As GraphDrawing2.GraphSettings, ByVal LoadScale As ProjectInfoHelper.ProjectInfo2, ByVal leftadj As Integer, ByVal topadj As Integer, ByVal tmpheight As Double, ByRef rchi As Integer, ByRef excludeheadmovetext_under1 As Boolean, ByRef linetoused As Integer, ByRef gcores As Boolean, ByRef ac As Integer, ByRef afont As Font, ByRef PS As SummaryTableBuilder.DesignSection, ByRef buseloadoverride As Boolean, ByRef userloadoverride As Boolean, ByRef momentfullload As Integer, ByRef pilerchi As Integer, ByRef apileres As PileResultCopier.PileAnalysis, ByRef gridid As Integer)
+
+            Dim md_def As Integer = BinaryResources.GetInt(1)
+            Dim tmpwidth As Double = Math.Max(UnitConversions.PressureUnitScale, linetoused)
+
+            If UnitConversions.ShowTextBoxes Then 'Draw single pile gridid=Chosen Stress
+                tmpwidth = BinaryResources.GetDouble(91)
+                If Not fpile.IsActive(rchi) Then Exit Sub
+            End If
+            'Calculate Base line location of pile
+            If fpile.IsHelical() Then
+                fpile.Draw(ga, CountryLookup.HelicalAnchors(fpile.Pile.Index), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+            Else
+                fpile.Pile.drawNH(ga, CountryLookup.NonHelicalSections(), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8))
+            End If
+
+            Select Case momentfullload
+                Case 0
+                    Dim resMin As Double, resMax As Double
+                    ReturnMaxMinDX(rchi, resMin, resMax, apileres.[as](rchi))
+                    Dim drawingmult As Double
+                    If resMax - resMin <> BinaryResources.GetDouble(8) Then
+                        drawingmult = (BinaryResources.GetInt(1) - pilerchi) / (resMax - resMin)
+                    Else
+                        drawingmult = BinaryResources.GetDouble(9)
+                    End If
+                    Draw_Pile_LateralDisplacements(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(21)).l, md_def, gridid)
+                Case 1
+                    Dim resMin As Double, resMax As Double
+                    ReturnMaxMinMoment(rchi, resMin, resMax, apileres.[as](rchi), UnitConversions.ForceRecalc, gridid)
+                    Dim drawingmult As Double
+                    If resMax - resMin <> BinaryResources.GetDouble(8) Then
+                        drawingmult = (BinaryResources.GetInt(1) - pilerchi) / (resMax - resMin)
+                    Else
+                        drawingmult = BinaryResources.GetDouble(3)
+                    End If
+                    Draw_Pile_Moments(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(19)).l, md_def, gridid)
+                Case 2
+                    Dim resMin As Double, resMax As Double
+                    ReturnMaxMinShear(rchi, resMin, resMax, apileres.[as](rchi), gridid)
+                    Dim drawingmult As Double
+                    If resMax - resMin <> BinaryResources.GetDouble(8) Then
+                        drawingmult = (BinaryResources.GetInt(1) - pilerchi) / (resMax - resMin)
+                    Else
+                        drawingmult = BinaryResources.GetDouble(3)
+                    End If
+                    Draw_Pile_Shears(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(20)).l, md_def, gridid)
+                Case 3
+                    Dim resMin As Double, resMax As Double
+                    ReturnMaxMinHreact(rchi, resMin, resMax, apileres.[as](rchi), gridid)
+                    Dim drawingmult As Double
+                    If resMax - resMin <> BinaryResources.GetDouble(8) Then
+                        drawingmult = (BinaryResources.GetInt(1) - pilerchi) / (resMax - resMin)
+                    Else
+                        drawingmult = BinaryResources.GetDouble(3)
+                    End If
+                    Draw_Pile_LateralSoilReactions(ga, rchi, apileres.[as](rchi), gs, drawingmult, leftadj, topadj, UnitConversions.GroundLayers(BinaryResources.GetInt(1)).l, md_def, gridid)
+
+            End Select
+            If UnitConversions.IsCalibrated Then 'draw dimensions
+                If fpile.IsHelical() Then
+                    fpile.Pile.DrawDimensions(ga, CountryLookup.HelicalAnchors(fpile.Pile.Index), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont)
+                Else
+                    fpile.Pile.drawdimensionsNH(ga, CountryLookup.NonHelicalSections(), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont)
+                End If
+                fpile.Pile.DrawDimensions(ga, CountryLookup.HelicalAnchors(fpile.Pile.Index), rchi, leftadj, topadj, gs, LoadScale, excludeheadmovetext_under1, tmpwidth, gcores, ac, afont)
+            End If
+
+
+        End Sub
+
+        Public Shared Function DetermineLoadDrawingScale(ByRef apf As SummaryTableBuilder.DesignSection, ByRef ch As Integer, ByRef gs As GraphDrawing2.GraphSettings) As Double
+            Dim Fxmax As Double = BinaryResources.GetDouble(16)
+            Dim HeightMax As Double, MaxLoad As Double, MaxDiatoTake As Double
+            For i As Integer = BinaryResources.GetInt(1) To apf.Footings.Count - BinaryResources.GetInt(0)
+                If apf.Footings(i).IsActive(ch) Then
+                    If apf.Footings(i).Piles.Count > BinaryResources.GetInt(1) Then 'For Generation Purposes
+                        For j As Integer = BinaryResources.GetInt(1) To apf.Footings(i).Piles.Count - BinaryResources.GetInt(0)
+                            HeightMax = Math.Max(HeightMax, Math.Abs(apf.Footings(i).Piles(j).Element.Results.Fx(ch)))
+                            MaxLoad = Math.Max(MaxLoad, apf.Footings(i).Piles(j).Element.Pile.GetLength())
+                        Next
+                    End If
+                    MaxDiatoTake = Math.Max(MaxDiatoTake, apf.Footings(i).Thickness)
+                End If
+            Next
+            If MaxLoad = BinaryResources.GetDouble(8) Then MaxLoad = BinaryResources.GetDouble(85)
+            If HeightMax <> BinaryResources.GetDouble(8) Then
+                Fxmax = Math.Max(BinaryResources.GetDouble(11) * MaxDiatoTake * gs.YScale, BinaryResources.GetDouble(195)) / HeightMax
+            End If
+            Return Fxmax
+        End Function
+        Public Shared Sub SetMaxMinWaveAndFlowPressures(ByRef drawhweave As Boolean, ByRef drawhflow As Boolean, ByRef ch As Integer, ByRef fx As Double, ByRef fxaddl As Double, ByRef Apileres As PileResultCopier.PileAnalysis, ByRef megaloadcase As Integer)
+            Dim fxWave As Double, fxWaveA As Double
+            If drawhweave Then
+                ReturnMaxMinUwave(ch, fxWave, fxWaveA, Apileres.[as](ch), megaloadcase)
+            End If
+            Dim fxLU As Double, fxLUA As Double
+            If drawhflow Then
+                ReturnMaxMinUflow(ch, fxLU, fxLUA, Apileres.[as](ch), megaloadcase)
+            End If
+            fx = Math.Min(fxLU, fxWave)
+            fxaddl = Math.Max(fxLUA, fxWaveA)
+        End Sub
+        Public Shared Sub SetGraphPositionsFromRight(ByRef PS As SummaryTableBuilder.DesignSection, ByRef gs As GraphDrawing2.GraphSettings, ByRef myLeft As Integer, ByRef myleft2 As Integer, ByRef nodedrawingoptions() As Boolean, ByRef fpile As CodeTables.PileModel, ByRef APileresdraw As PileResultCopier.PileAnalysis)
+            Dim rightLeft As Integer = (PS.ProjectInfo.Right - PS.Anchors3(BinaryResources.GetInt(1)).X()) * gs.XScale
+            rightLeft -= BinaryResources.GetInt(38)
+            myLeft = rightLeft - BinaryResources.GetInt(37)
+            myLeft = Math.Max(myLeft, BinaryResources.GetInt(295))
+            If nodedrawingoptions(BinaryResources.GetInt(257)) And PS.IsCalculated Then
+                If fpile.IsHelical Then
+                    If APileresdraw.bt Then
+                        myLeft = BinaryResources.GetDouble(17) * rightLeft - BinaryResources.GetDouble(288)
+                        myleft2 = BinaryResources.GetDouble(5) * rightLeft - BinaryResources.GetDouble(288)
+                        myLeft = Math.Max(myLeft, BinaryResources.GetInt(295))
+                        myleft2 = Math.Max(myleft2, BinaryResources.GetInt(54))
+                    End If
+                End If
+            End If
+
+        End Sub
+        Public Shared Function SettlementPY_ReturnYmax(ByRef rchi As Integer, ByRef PS As SummaryTableBuilder.DesignSection, ByRef apileres As PileResultCopier.PileAnalysis) As Double
+            Dim hmax As Double = BinaryResources.GetDouble(15)
+            If apileres.bs IsNot Nothing Then
+                For i As Integer = BinaryResources.GetInt(1) To apileres.bs(rchi).a.GetUpperBound(BinaryResources.GetInt(1))
+                    If apileres.bs(rchi).a IsNot Nothing Then hmax = Math.Max(hmax, apileres.bs(rchi).a(i).y(BinaryResources.GetInt(0)))
+                Next
+            End If
+
+            Return hmax
+        End Function
+        Public Shared Sub GenerateDepthCapacityTable(ByRef td As String(,), ByRef oen As CodeTables.PileModel, ByRef apileres As PileResultCopier.PileAnalysis)
+            td = Nothing
+            Dim phiValue As Double
+            If apileres.bq IsNot Nothing Then
+                Dim tdcap As Integer = apileres.bq.GetUpperBound(BinaryResources.GetInt(1))
+                tdcap += BinaryResources.GetInt(3)
+                If oen.IsHelical() Then
+                    ReDim td(BinaryResources.GetInt(17) - 1, tdcap)
+                Else
+                    ReDim td(BinaryResources.GetInt(16) - 1, tdcap)
+                End If
+                Dim ri As Integer = BinaryResources.GetInt(1)
+                'Find FS Points From PSU
+
+                td(BinaryResources.GetInt(1), ri) = TextDecoder.Decode("", 60677)
+                td(BinaryResources.GetInt(1), ri + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63372) & CountryLookup.GeneralInfo().Panel & TextDecoder.Decode("", 62067)
+                td(BinaryResources.GetInt(0), ri) = TextDecoder.Decode("", 59915)
+                td(BinaryResources.GetInt(0), ri + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63372) & CountryLookup.GeneralInfo().Material & TextDecoder.Decode("", 62067)
+                td(BinaryResources.GetInt(3), ri) = TextDecoder.Decode("", 61625)
+                td(BinaryResources.GetInt(3), ri + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63372) & CountryLookup.GeneralInfo().Material & TextDecoder.Decode("", 62067)
+
+                td(BinaryResources.GetInt(2), ri) = TextDecoder.Decode("", 57496)
+                td(BinaryResources.GetInt(2), ri + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63372) & CountryLookup.GeneralInfo().Material & TextDecoder.Decode("", 62067)
+                td(BinaryResources.GetInt(15), ri) = TextDecoder.Decode("", 60354)
+                td(BinaryResources.GetInt(15), ri + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63372) & CountryLookup.GeneralInfo().Material & TextDecoder.Decode("", 62067)
+                If oen.IsHelical() Then
+                    td(BinaryResources.GetInt(16), ri) = TextDecoder.Decode("", 63031)
+                    td(BinaryResources.GetInt(16), ri + BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63372) & CountryLookup.GeneralInfo().Packaging & TextDecoder.Decode("", 62067)
+
+                    For i As Integer = BinaryResources.GetInt(1) To apileres.bq.GetUpperBound(BinaryResources.GetInt(1))
+                        ri = i + BinaryResources.GetInt(3)
+                        td(BinaryResources.GetInt(1), ri) = Math.Round(apileres.bq(i), BinaryResources.GetInt(2))
+                        td(BinaryResources.GetInt(0), ri) = Math.Round(apileres.bm(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(3), ri) = Math.Round(apileres.bo(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(2), ri) = Math.Round(apileres.bn(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(15), ri) = Math.Round(apileres.bp(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        If GeometryHelpers.Find_VALatX(apileres.bu, apileres.bv, apileres.bq(i), phiValue, BinaryResources.GetInt(1)) Then
+                            td(BinaryResources.GetInt(16), ri) = Math.Round(phiValue, CountryLookup.Project3D.GeneralInfo.aj)
+                        Else
+                            td(BinaryResources.GetInt(16), ri) = TextDecoder.Decode("", 59880)
+                        End If
+                    Next
+                Else
+                    For i As Integer = BinaryResources.GetInt(1) To apileres.bq.GetUpperBound(BinaryResources.GetInt(1))
+                        ri = i + BinaryResources.GetInt(3)
+                        td(BinaryResources.GetInt(1), ri) = Math.Round(apileres.bq(i), BinaryResources.GetInt(2))
+                        td(BinaryResources.GetInt(0), ri) = Math.Round(apileres.bm(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(3), ri) = Math.Round(apileres.bo(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(2), ri) = Math.Round(apileres.bn(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                        td(BinaryResources.GetInt(15), ri) = Math.Round(apileres.bp(i), CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                    Next
+
+                End If
+            End If
+        End Sub
+
+        Public Shared Sub ReturnMaxMinHreact(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByRef megaloadcase As Integer)
+            Select Case megaloadcase
+                Case 0
+                    ReturnMaxMinHreactXX(p, xmin, xmax, a)
+                Case 1
+                    ReturnMaxMinHreactYY(p, xmin, xmax, a)
+                Case 2
+                    ReturnMaxMinHreactComb(p, xmin, xmax, a)
+            End Select
+        End Sub
+        'Soil reaction X (max and min)
+        Public Shared Sub ReturnMaxMinHreactXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).z)
+                xmin = Math.Min(xmin, a.PYpileRES(i).z)
+            Next
+
+        End Sub
+        'Soil reaction Y (max and min)
+        Public Shared Sub ReturnMaxMinHreactYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).aa)
+                xmin = Math.Min(xmin, a.PYpileRES(i).aa)
+            Next
+
+        End Sub
+        'Soil reaction Combination (max and min)
+        Public Shared Sub ReturnMaxMinHreactComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.PYpileRES(i).z, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).aa, BinaryResources.GetDouble(11))))
+            Next
+
+        End Sub
+        Public Shared Sub ReturnMaxMinMoment(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByVal ip As Boolean, ByRef megaloadcase As Integer)
+            Select Case megaloadcase
+                Case 0 'x
+                    If UseGlobalEnvelope Then
+                        ReturnMaxMinMomentXX_global(p, xmin, xmax, a, ip)
+                    Else
+                        ReturnMaxMinMomentXX(p, xmin, xmax, a, ip)
+                    End If
+                Case 1 'y
+                    If UseGlobalEnvelope Then
+                        ReturnMaxMinMomentYY_global(p, xmin, xmax, a, ip)
+                    Else
+                        ReturnMaxMinMomentYY(p, xmin, xmax, a, ip)
+                    End If
+                Case 2
+                    ReturnMaxMinMomentComb(p, xmin, xmax, a, ip)
+            End Select
+        End Sub
+        'Moments X (max and min) global
+        Public Shared Sub ReturnMaxMinMomentXX_global(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef item As PileResultCopier.StressPoint, ByVal ipile As Boolean)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To item.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, item.PYpileRES(i).h)
+                xmax = Math.Max(xmax, item.PYpileRES(i).g)
+                xmin = Math.Min(xmin, item.PYpileRES(i).h)
+                xmin = Math.Min(xmin, item.PYpileRES(i).g)
+            Next
+            If ipile Then
+                For i As Integer = BinaryResources.GetInt(1) To item.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                    xmax = Math.Max(xmax, item.PYpileRES(i).McapXX)
+                    xmin = Math.Min(xmin, -item.PYpileRES(i).McapXX)
+                Next
+            End If
+        End Sub
+        'Moments X (max and min)
+        Public Shared Sub ReturnMaxMinMomentXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef item As PileResultCopier.StressPoint, ByVal ipile As Boolean)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To item.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, item.PYpileRES(i).a)
+                xmax = Math.Max(xmax, item.PYpileRES(i).MTOP_XX)
+                xmin = Math.Min(xmin, item.PYpileRES(i).a)
+                xmin = Math.Min(xmin, item.PYpileRES(i).MTOP_XX)
+            Next
+            If ipile Then
+                For i As Integer = BinaryResources.GetInt(1) To item.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                    xmax = Math.Max(xmax, item.PYpileRES(i).McapXX)
+                    xmin = Math.Min(xmin, -item.PYpileRES(i).McapXX)
+                Next
+            End If
+        End Sub
+        'Moments Y (max and min)
+        Public Shared Sub ReturnMaxMinMomentYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByVal ipile As Boolean)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).oek)
+                xmax = Math.Max(xmax, a.PYpileRES(i).c)
+                xmin = Math.Min(xmin, a.PYpileRES(i).oek)
+                xmin = Math.Min(xmin, a.PYpileRES(i).c)
+            Next
+            If ipile Then
+                For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                    xmax = Math.Max(xmax, a.PYpileRES(i).McapYY)
+                    xmin = Math.Min(xmin, -a.PYpileRES(i).McapYY)
+                Next
+            End If
+        End Sub
+
+        'Moments Y (max and min) global
+        Public Shared Sub ReturnMaxMinMomentYY_global(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByVal ipile As Boolean)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).l)
+                xmax = Math.Max(xmax, a.PYpileRES(i).k)
+                xmin = Math.Min(xmin, a.PYpileRES(i).l)
+                xmin = Math.Min(xmin, a.PYpileRES(i).k)
+            Next
+            If ipile Then
+                For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                    xmax = Math.Max(xmax, a.PYpileRES(i).McapYY)
+                    xmin = Math.Min(xmin, -a.PYpileRES(i).McapYY)
+                Next
+            End If
+        End Sub
+        'Moments Combination (max and min)
+        Public Shared Sub ReturnMaxMinMomentComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByVal ipile As Boolean)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).p)
+                xmax = Math.Max(xmax, a.PYpileRES(i).o)
+            Next
+            If ipile Then
+                For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                    xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.PYpileRES(i).McapYY, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).McapXX, BinaryResources.GetDouble(11))))
+                    xmin = Math.Min(xmin, xmax)
+                Next
+            End If
+        End Sub
+        Public Shared Sub ReturnMaxMinShear(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByRef megaloadcase As Integer)
+            Select Case megaloadcase
+                Case 0
+                    If UseGlobalEnvelope Then
+                        ReturnMaxMinShearXX_global(p, xmin, xmax, a)
+                    Else
+                        ReturnMaxMinShearXX(p, xmin, xmax, a)
+                    End If
+                Case 1
+                    If UseGlobalEnvelope Then
+                        ReturnMaxMinShearYY_global(p, xmin, xmax, a)
+                    Else
+                        ReturnMaxMinShearYY(p, xmin, xmax, a)
+                    End If
+                Case 2
+                    ReturnMaxMinShearComb(p, xmin, xmax, a)
+            End Select
+        End Sub
+
+        Public Shared Sub ReturnMaxMinShearComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).r)
+                xmax = Math.Max(xmax, a.PYpileRES(i).q)
+            Next
+        End Sub
+
+
+        'Shear X (max and min)
+        Public Shared Sub ReturnMaxMinShearXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).b)
+                xmax = Math.Max(xmax, a.PYpileRES(i).VTOP_XX)
+                xmin = Math.Min(xmin, a.PYpileRES(i).b)
+                xmin = Math.Min(xmin, a.PYpileRES(i).VTOP_XX)
+            Next
+        End Sub
+        'Shear Y (max and min)
+        Public Shared Sub ReturnMaxMinShearYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).f)
+                xmax = Math.Max(xmax, a.PYpileRES(i).e)
+                xmin = Math.Min(xmin, a.PYpileRES(i).f)
+                xmin = Math.Min(xmin, a.PYpileRES(i).e)
+            Next
+        End Sub
+        'Shear X (max and min) global
+        Public Shared Sub ReturnMaxMinShearXX_global(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).j)
+                xmax = Math.Max(xmax, a.PYpileRES(i).i)
+                xmin = Math.Min(xmin, a.PYpileRES(i).j)
+                xmin = Math.Min(xmin, a.PYpileRES(i).i)
+            Next
+        End Sub
+        'Shear Y (max and min) global
+        Public Shared Sub ReturnMaxMinShearYY_global(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).n)
+                xmax = Math.Max(xmax, a.PYpileRES(i).m)
+                xmin = Math.Min(xmin, a.PYpileRES(i).n)
+                xmin = Math.Min(xmin, a.PYpileRES(i).m)
+            Next
+        End Sub
+        Public Shared Sub ReturnMaxMinDX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).DX)
+                xmin = Math.Min(xmin, a.PYpileRES(i).DX)
+            Next
+        End Sub
+        Public Shared Sub ReturnMaxMinDZ(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).DZ)
+                xmin = Math.Min(xmin, a.PYpileRES(i).DZ)
+            Next
+        End Sub
+        Public Shared Sub ReturnMaxMinRX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).w)
+                xmin = Math.Min(xmin, a.PYpileRES(i).w)
+            Next
+        End Sub
+        Public Shared Sub ReturnMaxMinRY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).x)
+                xmin = Math.Min(xmin, a.PYpileRES(i).x)
+            Next
+        End Sub
+        Public Shared Sub ReturnMaxMinCombR(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.PYpileRES(i).w, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).x, BinaryResources.GetDouble(11))))
+                xmin = Math.Min(xmin, Math.Sqrt(Math.Pow(a.PYpileRES(i).w, BinaryResources.GetDouble(11)) + Math.Pow(a.PYpileRES(i).x, BinaryResources.GetDouble(11))))
+            Next
+        End Sub
+        Public Shared Sub ReturnMaxMinDY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).DY)
+                xmin = Math.Min(xmin, a.PYpileRES(i).DY)
+            Next
+        End Sub
+        Public Shared Sub ReturnMaxMinComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.PYpileRES(i).s)
+                xmin = Math.Min(xmin, a.PYpileRES(i).s)
+            Next
+        End Sub
+
+        Public Shared Sub ReturnMaxMinP(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByVal pTtypebool As Boolean)
+            xmin = BinaryResources.GetDouble(8) : xmax = BinaryResources.GetDouble(8)
+            If pTtypebool Then
+                For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                    xmax = Math.Max(xmax, a.PYpileRES(i).Paxial)
+                    xmin = Math.Min(xmin, a.PYpileRES(i).ag)
+
+                    If a.PYpileRES(i).Paxial >= BinaryResources.GetDouble(8) Then
+                        xmax = Math.Max(xmax, a.PYpileRES(i).Pcap)
+                    Else
+                        xmin = Math.Min(xmin, -a.PYpileRES(i).Pcap)
+                    End If
+                Next
+            Else
+                For i As Integer = BinaryResources.GetInt(1) To a.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+                    xmax = Math.Max(xmax, a.PYpileRES(i).Paxial)
+                    xmin = Math.Min(xmin, a.PYpileRES(i).ag)
+
+                Next
+
+            End If
+        End Sub
+        Public Shared Sub ReturnMaxMinSideShear(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = GeometryHelpers.Array_FindMin(a.d)
+            xmax = GeometryHelpers.Array_FindMax(a.d)
+        End Sub
+        Public Shared Sub ReturnMaxMinSuOrC(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = GeometryHelpers.Array_FindMin(a.c)
+            xmax = GeometryHelpers.Array_FindMax(a.c)
+        End Sub
+        Public Shared Sub ReturnMaxMinUwave(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByRef megaloadcase As Integer)
+            Select Case megaloadcase
+                Case 0
+                    ReturnMaxMinUwaveXX(p, xmin, xmax, a)
+                Case 1
+                    ReturnMaxMinUwaveYY(p, xmin, xmax, a)
+                Case 2
+                    ReturnMaxMinUwaveComb(p, xmin, xmax, a)
+            End Select
+        End Sub
+
+
+        'Wave X (max and min)
+        Public Shared Sub ReturnMaxMinUwaveXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.ap.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.ap(i))
+                xmin = Math.Min(xmin, a.ap(i))
+            Next
+
+        End Sub
+        'Wave Y (max and min)
+        Public Shared Sub ReturnMaxMinUwaveYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.ap.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.aq(i))
+                xmin = Math.Min(xmin, a.aq(i))
+            Next
+
+        End Sub
+        'Wave Combination (max and min)
+        Public Shared Sub ReturnMaxMinUwaveComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.ap.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.ap(i), BinaryResources.GetDouble(11)) + Math.Pow(a.aq(i), BinaryResources.GetDouble(11))))
+            Next
+
+        End Sub
+        Public Shared Sub ReturnMaxMinUflow(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint, ByRef megaloadcase As Integer)
+            Select Case megaloadcase
+                Case 0
+                    ReturnMaxMinUflowXX(p, xmin, xmax, a)
+                Case 1
+                    ReturnMaxMinUflowYY(p, xmin, xmax, a)
+                Case 2
+                    ReturnMaxMinUflowComb(p, xmin, xmax, a)
+            End Select
+        End Sub
+
+        'Flow X (max and min)
+        Public Shared Sub ReturnMaxMinUflowXX(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.ar.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.ar(i))
+                xmin = Math.Min(xmin, a.ar(i))
+            Next
+
+        End Sub
+        'Flow Y (max and min)
+        Public Shared Sub ReturnMaxMinUflowYY(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.ar.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, a.[as](i))
+                xmin = Math.Min(xmin, a.[as](i))
+            Next
+
+        End Sub
+        'Flow Combination (max and min)
+        Public Shared Sub ReturnMaxMinUflowComb(ByRef p As Integer, ByRef xmin As Double, ByRef xmax As Double, ByRef a As PileResultCopier.StressPoint)
+            xmin = BinaryResources.GetDouble(8)
+            xmax = BinaryResources.GetDouble(8)
+            For i As Integer = BinaryResources.GetInt(1) To a.ar.GetUpperBound(BinaryResources.GetInt(1))
+                xmax = Math.Max(xmax, Math.Sqrt(Math.Pow(a.ar(i), BinaryResources.GetDouble(11)) + Math.Pow(a.[as](i), BinaryResources.GetDouble(11))))
+            Next
+
+        End Sub
+
+        Public Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef a As PileResultCopier.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean)
+            'LOCAL MAXIMA AND MINIMA
+            Dim i As Integer, stepi As Integer, c2x As Integer, c2y As Integer
+            Dim p1 As Integer, p2 As Integer, p3 As Integer, p4 As Integer, br As New SolidBrush(Color.Black)
+
+            Dim yMult As Double = gs.XScale, xmult As Double = gs.YScale
+            Dim v1 As New Drawing2D.GraphicsPath
+            Try
+                stepi = leftX.GetUpperBound(BinaryResources.GetInt(1))
+                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.XCoord(stepi), a.ZCoord(stepi), a.XCoord(BinaryResources.GetInt(1)), a.ZCoord(BinaryResources.GetInt(1)))
+                pAngle += BinaryResources.GetDouble(12)
+
+                i = BinaryResources.GetInt(1)
+                p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                For i = BinaryResources.GetInt(1) To stepi
+                    p4 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p2 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    v1.AddLine(p1, p3, p2, p4)
+                    c2y = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    c2x = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    v1.AddLine(p2, p4, c2x, c2y)
+                    p1 = c2x : p3 = c2y
+                Next
+                i = stepi
+                p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                v1.AddLine(p2, p4, p1, p3)
+                v1.CloseFigure()
+                Dim usealpha As Integer = Math.Max(UnitConversions.CutoffDepth, BinaryResources.GetDouble(288))
+                br.Color = GraphDrawing2.ReturnColor(UnitConversions.ShowGridNumbers, usealpha, SolidBrushParam.Color)
+
+                g.FillPath(br, v1)
+                g.DrawPath(MyPen, v1)
+            Catch ex As Exception
+
+            End Try
+            If drawvalues Then
+                PlotValuesLocalMaximaMin(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
+            End If
+        End Sub
+
+        Public Shared Sub Draw_Along_Points_Perp(ByRef g As Graphics, ByRef a As PileResultCopier.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean)
+            'LOCAL MAXIMA AND MINIMA
+            Dim i As Integer, stepi As Integer, c2x As Integer, c2y As Integer
+            Dim p1 As Integer, p2 As Integer, p3 As Integer, p4 As Integer, br As New SolidBrush(Color.Black)
+
+            Dim yMult As Double = gs.XScale, xmult As Double = gs.YScale
+            Dim v1 As New Drawing2D.GraphicsPath
+            Try
+                stepi = leftX.GetUpperBound(BinaryResources.GetInt(1))
+                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.XCoord(stepi), a.ZCoord(stepi), a.XCoord(BinaryResources.GetInt(1)), a.ZCoord(BinaryResources.GetInt(1)))
+                pAngle += BinaryResources.GetDouble(12)
+                i = BinaryResources.GetInt(1)
+                p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                For i = BinaryResources.GetInt(1) To stepi
+                    p4 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p2 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    v1.AddLine(p1, p3, p2, p4)
+                    c2y = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    c2x = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    v1.AddLine(p2, p4, c2x, c2y)
+                    p1 = c2x : p3 = c2y
+                Next
+                i = stepi
+                p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                v1.AddLine(p2, p4, p1, p3)
+                v1.CloseFigure()
+                Dim usealpha As Integer = Math.Max(UnitConversions.CutoffDepth, BinaryResources.GetDouble(288))
+                br.Color = GraphDrawing2.ReturnColor(UnitConversions.ShowGridNumbers, usealpha, SolidBrushParam.Color)
+                g.FillPath(br, v1)
+                g.DrawPath(MyPen, v1)
+            Catch ex As Exception
+
+            End Try
+            If drawvalues Then
+                PlotValuesLocalMaximaMin_Perp(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
+            End If
+        End Sub
+        Public Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef a As PileResultCopier.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean, ByVal filledIn As Boolean)
+            'LOCAL MAXIMA AND MINIMA
+            Dim i As Integer, stepi As Integer, c2x As Integer, c2y As Integer
+            Dim p1 As Integer, p2 As Integer, p3 As Integer, p4 As Integer, br As New SolidBrush(Color.Black)
+
+            Dim yMult As Double = gs.XScale, xmult As Double = gs.YScale
+            Dim v1 As New Drawing2D.GraphicsPath
+
+
+
+            Try
+                'graph line before the maxxima and minima ...first input call the prev one is along line to be considered
+                stepi = leftX.GetUpperBound(BinaryResources.GetInt(1))
+                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.XCoord(stepi), a.ZCoord(stepi), a.XCoord(BinaryResources.GetInt(1)), a.ZCoord(BinaryResources.GetInt(1)))
+                pAngle += BinaryResources.GetDouble(12)
+                If filledIn Then
+                    i = BinaryResources.GetInt(1)
+                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                Else
+                    i = BinaryResources.GetInt(0)
+                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                End If
+                For i = BinaryResources.GetInt(1) To stepi
+                    p4 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p2 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    v1.AddLine(p1, p3, p2, p4)
+                    c2y = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    c2x = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    v1.AddLine(p2, p4, c2x, c2y)
+                    p1 = c2x : p3 = c2y
+                Next
+                If filledIn Then
+                    i = stepi
+                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                    v1.AddLine(p2, p4, p1, p3)
+                End If
+                If filledIn Then v1.CloseFigure()
+                If filledIn Then
+                    Dim usealpha As Integer = Math.Max(UnitConversions.CutoffDepth, BinaryResources.GetDouble(288))
+                    br.Color = GraphDrawing2.ReturnColor(UnitConversions.ShowGridNumbers, usealpha, SolidBrushParam.Color)
+                    g.FillPath(br, v1)
+                End If
+                g.DrawPath(MyPen, v1)
+
+            Catch ex As Exception
+
+            End Try
+
+            If drawvalues Then
+                PlotValuesLocalMaximaMin(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
+            End If
+        End Sub
+        Public Shared Sub PlotValuesLocalMaximaMin(ByRef g As Graphics, ByRef a As PileResultCopier.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
+            'LOCAL MAXIMA AND MINIMA
+            Dim i As Integer, stepi As Integer
+            Dim p1 As Integer, p3 As Integer
+
+            Dim yMult As Double = gs.XScale, xmult As Double = gs.YScale
+
+            Dim midstr As String
+            Try
+                stepi = a.ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.XCoord(stepi), a.ZCoord(stepi), a.XCoord(BinaryResources.GetInt(1)), a.ZCoord(BinaryResources.GetInt(1)))
+                pAngle += BinaryResources.GetDouble(12)
+                If Not negative_orientation Then
+                    'store peak positive values
+                    For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
+                        If (Math.Abs(leftX(i)) > Math.Abs(leftX(i - BinaryResources.GetInt(0))) And Math.Abs(leftX(i)) > Math.Abs(leftX(i + BinaryResources.GetInt(0)))) AndAlso (If(i = BinaryResources.GetInt(0), 1, 0) = BinaryResources.GetInt(1) Or Math.Abs(leftX(i)) > Math.Abs(rightX(i - BinaryResources.GetInt(0)))) Then
+                            p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            midstr = Math.Round(leftX(i), cd) & Lstr
+                            g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                        End If
+                    Next
+                    i = BinaryResources.GetInt(1)
+                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    If If(rightX(i) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(Not (Math.Abs(rightX(BinaryResources.GetInt(1))) >= Math.Abs(leftX(BinaryResources.GetInt(0)))), 1, 0) = BinaryResources.GetInt(1) Then
+                        midstr = Math.Round(rightX(i), cd) & Lstr
+                        g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                    End If
+                    i = stepi
+                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    If rightX(i) <> BinaryResources.GetDouble(8) Then
+                        midstr = Math.Round(rightX(i), cd) & Lstr
+                        g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                    End If
+                Else
+                    'store negative values
+                    i = BinaryResources.GetInt(1)
+                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    midstr = Math.Round(rightX(i), cd) & Lstr
+                    g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                    For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
+                        If leftX(i) <> rightX(i) Then
+                            p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            midstr = Math.Round(leftX(i), cd) & Lstr
+                            g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                            p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            midstr = Math.Round(rightX(i), cd) & Lstr
+                            g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                        End If
+                    Next
+                    i = stepi
+                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    midstr = Math.Round(leftX(i), cd) & Lstr
+                    g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+
+
+                End If
+            Catch ex As Exception
+
+            End Try
+
+        End Sub
+
+
+
+        Public Shared Sub PlotValuesLocalMaximaMin_Perp(ByRef g As Graphics, ByRef a As PileResultCopier.StressPoint, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
+            'LOCAL MAXIMA AND MINIMA
+            Dim i As Integer, stepi As Integer
+            Dim p1 As Integer, p3 As Integer
+
+            Dim yMult As Double = gs.XScale, xmult As Double = gs.YScale
+
+            Dim midstr As String
+            Try
+                stepi = a.ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.XCoord(stepi), a.ZCoord(stepi), a.XCoord(BinaryResources.GetInt(1)), a.ZCoord(BinaryResources.GetInt(1)))
+                pAngle += BinaryResources.GetDouble(12)
+                If Not negative_orientation Then
+                    'store peak positive values
+                    For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
+                        If (Math.Abs(leftX(i)) > Math.Abs(leftX(i - BinaryResources.GetInt(0))) And Math.Abs(leftX(i)) > Math.Abs(leftX(i + BinaryResources.GetInt(0)))) AndAlso (If(i = BinaryResources.GetInt(0), 1, 0) = BinaryResources.GetInt(1) Or Math.Abs(leftX(i)) > Math.Abs(rightX(i - BinaryResources.GetInt(0)))) Then
+                            p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                            midstr = Math.Round(leftX(i), cd) & Lstr
+                            g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                        End If
+                    Next
+                    i = BinaryResources.GetInt(1)
+                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    If If(rightX(i) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(Not (Math.Abs(rightX(BinaryResources.GetInt(1))) >= Math.Abs(leftX(BinaryResources.GetInt(0)))), 1, 0) = BinaryResources.GetInt(1) Then
+                        midstr = Math.Round(rightX(i), cd) & Lstr
+                        g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                    End If
+                    i = stepi
+                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    If rightX(i) <> BinaryResources.GetDouble(8) Then
+                        midstr = Math.Round(rightX(i), cd) & Lstr
+                        g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                    End If
+                Else
+                    'store negative values
+                    i = BinaryResources.GetInt(1)
+                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    midstr = Math.Round(rightX(i), cd) & Lstr
+                    g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                    For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
+                        If leftX(i) <> rightX(i) Then
+                            p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                            midstr = Math.Round(leftX(i), cd) & Lstr
+                            g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                            p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - rightX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                            midstr = Math.Round(rightX(i), cd) & Lstr
+                            g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                        End If
+                    Next
+                    i = stepi
+                    p3 = topadj + (gs.Ymax - a.ZCoord(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoord(i) - gs.Xmin) * yMult - leftX(i) * rchi - L * yMult * Math.Cos(pAngle)
+                    midstr = Math.Round(leftX(i), cd) & Lstr
+                    g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+
+
+                End If
+            Catch ex As Exception
+
+            End Try
+
+        End Sub
+        Public Shared Sub PassSampleDataToMomentShearDX(ByRef ap As PileResultCopier.StressPoint)
+            Dim i As Integer, step1 As Integer = ap.PYpileRES.GetUpperBound(BinaryResources.GetInt(1))
+            For i = BinaryResources.GetInt(1) To step1
+                ap.PYpileRES(i).MTOP_XX = BinaryResources.GetDouble(359) * Math.Sin(CDbl(i) / CDbl(step1) * BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10))
+                ap.PYpileRES(i).a = ap.PYpileRES(i).MTOP_XX
+                ap.PYpileRES(i).VTOP_XX = step1 / BinaryResources.GetDouble(11) - i
+                ap.PYpileRES(i).b = ap.PYpileRES(i).VTOP_XX
+                ap.PYpileRES(i).DX = BinaryResources.GetDouble(11) - (BinaryResources.GetInt(3) * i) / step1
+            Next
+        End Sub
+        Public Shared Sub DrawAxialLoadReaction(ByRef g As Graphics, ByRef loadcase As Integer, ByRef gs As GraphDrawing2.GraphSettings, ByRef leftadj As Integer, ByRef topadj As Integer, ByRef fnd As FootingModule.Footing, ByRef Fymax As Double, ByRef diax As Double, ByRef diaz As Double)
+            If fnd.Piles.Count = 0 Then Exit Sub
+            Dim xadj As Double, yadj As Double
+            'Draw pilecap Paxial
+            Dim papercap As New Pen(Color.DarkGreen, BinaryResources.GetFloat(2))
+            For i As Integer = BinaryResources.GetInt(1) To fnd.Piles.Count - BinaryResources.GetInt(0)
+                If If(Not (fnd.Piles(i).Element.Pile.CoordY >= diax), 1, 0) = BinaryResources.GetInt(1) And If(Not (fnd.Piles(i).Element.Pile.CoordY <= diaz), 1, 0) = BinaryResources.GetInt(1) Then
+                    xadj = leftadj + (fnd.Piles(i).Element.Pile.CoordX - gs.Xmin) * gs.XScale
+                    yadj = topadj + (gs.Ymax - fnd.Piles(i).Element.Pile.CoordZ) * gs.YScale
+                    Dim tmpload As Double = fnd.Piles(i).Element.Results.Fx(loadcase) * Fymax
+                    Dim VECTORAngle As Double = GeometryHelpers.ToRadians(fnd.Piles(i).Element.Pile.Angle)
+                    VECTORAngle = Math.Acos(Math.Cos(VECTORAngle) * Math.Cos(GeometryHelpers.ToRadians(fnd.Piles(i).Element.Pile.AnglePlan)))
+                    Dim sinvect As Double = Math.Sin(VECTORAngle)
+                    VECTORAngle = Math.Atan(Math.Tan(VECTORAngle) * gs.YScale / gs.XScale)
+                    If Math.Sin(VECTORAngle) < BinaryResources.GetDouble(8) And sinvect > BinaryResources.GetDouble(8) Then VECTORAngle += BinaryResources.GetDouble(10)
+                    Dim rstrtext As String
+                    If fnd.Piles(i).Element.Results.Deflection(loadcase) < -fnd.Piles(i).Element.Results.Fx(loadcase) Then
+                        tmpload = Math.Abs(fnd.Piles(i).Element.Results.Deflection(loadcase) * Fymax)
+                        VECTORAngle += BinaryResources.GetDouble(10)
+                        rstrtext = Math.Round(Math.Abs(fnd.Piles(i).Element.Results.Deflection(loadcase)), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
+                    Else
+                        rstrtext = Math.Round(fnd.Piles(i).Element.Results.Fx(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
+                    End If
+                    GraphDrawing2.DrawLeaderTo(g, xadj, yadj, tmpload, VECTORAngle, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, papercap, UnitConversions.TitleFont, BinaryResources.GetDouble(8))
+                End If
+            Next
+        End Sub
+
+        Public Shared Sub Draw_StressRatioOnPile(ByRef g As Graphics, rchi As Integer, ByRef fpile As CodeTables.PileModel, ByRef Apileres As PileResultCopier.PileAnalysis, ByVal gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef afont As Font)
+            Dim br As New SolidBrush(Color.Black)
+            Dim yMult As Double = gs.XScale, xmult As Double = gs.YScale
+            Dim sb As New SolidBrush(Color.Blue)
+
+            If gs.DrawCurve Then
+                'Draw Pile
+                Dim PileYRotate() As Double = New Double(BinaryResources.GetInt(15) - 1) {}, PileXRotate() As Double = New Double(BinaryResources.GetInt(15) - 1) {}
+                Dim stressratio As Double
+                Dim PAngle As Double = fpile.Angle - BinaryResources.GetDouble(198)
+                Dim ShearAngle As Double = GeometryHelpers.ToRadians(PAngle)
+                ShearAngle = Math.Asin(Math.Sin(ShearAngle) * Math.Cos(GeometryHelpers.ToRadians(fpile.AnglePlan)))
+                'Draw Chunk
+                Dim dkt As Double = CountryLookup.GeneralInfo().Span
+                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.[as](rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
+                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.[as](rchi).XCoord(dkx) - Apileres.[as](rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.[as](rchi).XCoord(dkx) + Apileres.[as](rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.[as](rchi).XCoord(dkx) + Apileres.[as](rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.[as](rchi).XCoord(dkx) - Apileres.[as](rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.[as](rchi).ZCoord(dkx)
+                    PileXRotate(BinaryResources.GetInt(0)) = PileXRotate(BinaryResources.GetInt(1))
+                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.[as](rchi).ZCoord(dkx + BinaryResources.GetInt(0))
+                    PileXRotate(BinaryResources.GetInt(2)) = PileXRotate(BinaryResources.GetInt(3))
+                    If ShearAngle <> BinaryResources.GetDouble(8) Then
+                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.[as](rchi).XCoord(dkx), Apileres.[as](rchi).ZCoord(dkx), ShearAngle)
+                    End If
+                    Try
+                        stressratio = Math.Round(Apileres.[as](rchi).PYpileRES(dkx).StressCheck, BinaryResources.GetInt(0))
+                        sb.Color = UnitConversions.interpolatedColor(stressratio)
+                    Catch ex As Exception
+                        sb.Color = Color.Red
+                    End Try
+                    GraphDrawing2.DrawFillPath(g, PileYRotate, PileXRotate, gs, leftadj, topadj, sb, Nothing)
+
+                Next
+                'Plot Maximum
+                If UnitConversions.ShowMeshLines Then 'Actual location
+                    Dim Maxz As Double = Apileres.[as](rchi).ZCoord(BinaryResources.GetInt(1))
+                    Dim Maxcheck As Double = BinaryResources.GetDouble(8)
+                    Dim Maxxtw As Double
+                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.[as](rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+                        If Apileres.[as](rchi).PYpileRES(dkx).StressCheck > Maxcheck Then
+                            Maxz = Apileres.[as](rchi).ZCoord(dkx)
+                            Maxxtw = Apileres.[as](rchi).XCoord(dkx) + Apileres.[as](rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                            Maxcheck = Apileres.[as](rchi).PYpileRES(dkx).StressCheck
+                        End If
+                    Next
+                    Dim topadj2 As Integer = topadj + (gs.Ymax - Maxz) * xmult - BinaryResources.GetDouble(60)
+
+                    Dim leftadj2 As Integer = leftadj + (Maxxtw - gs.Xmin) * yMult + BinaryResources.GetDouble(60)
+                    g.DrawString(Math.Round(Maxcheck, BinaryResources.GetInt(2)), afont, br, leftadj2, topadj2)
+                End If
+            End If
+
+        End Sub
+
+        Public Shared Sub Draw_StressRatioOnPileShear(ByRef g As Graphics, rchi As Integer, ByRef fpile As CodeTables.PileModel, ByRef Apileres As PileResultCopier.PileAnalysis, ByVal gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef afont As Font)
+            Dim br As New SolidBrush(Color.Black)
+            Dim yMult As Double = gs.XScale, xmult As Double = gs.YScale
+            Dim sb As New SolidBrush(Color.Blue)
+
+            If gs.DrawCurve Then
+                'Draw Pile
+                Dim PileYRotate() As Double = New Double(BinaryResources.GetInt(15) - 1) {}, PileXRotate() As Double = New Double(BinaryResources.GetInt(15) - 1) {}
+                Dim stressratio As Double
+                Dim PAngle As Double = fpile.Angle - BinaryResources.GetDouble(198)
+                Dim ShearAngle As Double = GeometryHelpers.ToRadians(PAngle)
+                'Draw Chunk
+                Dim dkt As Double = CountryLookup.GeneralInfo().Span
+                For dkx As Integer = BinaryResources.GetInt(1) To Apileres.[as](rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - BinaryResources.GetInt(0)
+                    PileYRotate(BinaryResources.GetInt(1)) = Apileres.[as](rchi).XCoord(dkx) - Apileres.[as](rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(0)) = Apileres.[as](rchi).XCoord(dkx) + Apileres.[as](rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(3)) = Apileres.[as](rchi).XCoord(dkx) + Apileres.[as](rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileYRotate(BinaryResources.GetInt(2)) = Apileres.[as](rchi).XCoord(dkx) - Apileres.[as](rchi).i(dkx + BinaryResources.GetInt(0)) * dkt / BinaryResources.GetDouble(11)
+                    PileXRotate(BinaryResources.GetInt(1)) = Apileres.[as](rchi).ZCoord(dkx)
+                    PileXRotate(BinaryResources.GetInt(0)) = PileXRotate(BinaryResources.GetInt(1))
+                    PileXRotate(BinaryResources.GetInt(3)) = Apileres.[as](rchi).ZCoord(dkx + BinaryResources.GetInt(0))
+                    PileXRotate(BinaryResources.GetInt(2)) = PileXRotate(BinaryResources.GetInt(3))
+                    If ShearAngle <> BinaryResources.GetDouble(8) Then
+                        GeometryHelpers.Rotate_CoordinatesMult(PileYRotate, PileXRotate, Apileres.[as](rchi).XCoord(dkx), Apileres.[as](rchi).ZCoord(dkx), ShearAngle)
+                    End If
+                    Try
+                        stressratio = Math.Round(Apileres.[as](rchi).PYpileRES(dkx).StressCheckV, BinaryResources.GetInt(0))
+                        sb.Color = UnitConversions.interpolatedColor(stressratio)
+                    Catch ex As Exception
+                        sb.Color = Color.Red
+                    End Try
+                    GraphDrawing2.DrawFillPath(g, PileYRotate, PileXRotate, gs, leftadj, topadj, sb, Nothing)
+
+                Next
+
+                'Plot Maximum
+                If UnitConversions.ShowMeshLines Then 'Actual location
+                    Dim Maxz As Double = Apileres.[as](rchi).ZCoord(BinaryResources.GetInt(1))
+                    Dim Maxcheck As Double = BinaryResources.GetDouble(8)
+                    Dim Maxxtw As Double
+                    For dkx As Integer = BinaryResources.GetInt(1) To Apileres.[as](rchi).ZCoord.GetUpperBound(BinaryResources.GetInt(1))
+                        If Apileres.[as](rchi).PYpileRES(dkx).StressCheckV > Maxcheck Then
+                            Maxz = Apileres.[as](rchi).ZCoord(dkx)
+                            Maxxtw = Apileres.[as](rchi).XCoord(dkx) + Apileres.[as](rchi).i(dkx) * dkt / BinaryResources.GetDouble(11)
+                            Maxcheck = Apileres.[as](rchi).PYpileRES(dkx).StressCheckV
+                        End If
+                    Next
+                    Dim topadj2 As Integer = topadj + (gs.Ymax - Maxz) * xmult - BinaryResources.GetDouble(60)
+
+                    Dim leftadj2 As Integer = leftadj + (Maxxtw - gs.Xmin) * yMult + BinaryResources.GetDouble(60)
+                    g.DrawString(Math.Round(Maxcheck, BinaryResources.GetInt(2)), afont, br, leftadj2, topadj2)
+                End If
+            End If
+
+        End Sub
+        Public Shared Sub Draw_StressRatioGEONotes(ByRef g As Graphics, ByRef apileres As PileResultCopier.PileAnalysis, ByRef loadcase As Integer, ByRef fpile As CodeTables.PileModel, ByRef leftadj As Integer, ByRef topadj As Integer, ByRef afont As Font, ByRef purebrush As Brush)
+            Dim GeomtricSTRESSRATIOSIDE As String = Math.Round(apileres.k(loadcase), BinaryResources.GetInt(2))
+            If UnitConversions.IsMetric Then GeomtricSTRESSRATIOSIDE = Math.Round(apileres.CriticalCompression, BinaryResources.GetInt(2))
+            If UnitConversions.IsSolving Then GeomtricSTRESSRATIOSIDE = Math.Round(apileres.af, BinaryResources.GetInt(2))
+            'Massage values for text
+            GeomtricSTRESSRATIOSIDE = TextDecoder.Decode("", 60562) & GeomtricSTRESSRATIOSIDE
+            Dim GeomtricSTRESSRATIOEND As String = Math.Round(apileres.n(loadcase), BinaryResources.GetInt(2))
+            If UnitConversions.IsMetric Then GeomtricSTRESSRATIOEND = Math.Round(apileres.CriticalStructural, BinaryResources.GetInt(2))
+            If UnitConversions.IsSolving Then GeomtricSTRESSRATIOEND = Math.Round(apileres.ae, BinaryResources.GetInt(2))
+            GeomtricSTRESSRATIOEND = TextDecoder.Decode("", 63202) & GeomtricSTRESSRATIOEND
+            'PEAK UPDRAG AND TIP RESISTANCE
+
+            Dim pgeot As String = TextDecoder.Decode("", 59309) & Math.Round(apileres.PallGEO(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
+            Dim PultC As String = TextDecoder.Decode("", 63268) & Math.Round(apileres.u(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
+            Dim cap As String = GeomtricSTRESSRATIOSIDE & TextDecoder.Decode("", 58494) & GeomtricSTRESSRATIOEND & TextDecoder.Decode("", 58494) & pgeot & TextDecoder.Decode("", 58494) & PultC & TextDecoder.Decode("", 58494)
+            Dim pstr As String = TextDecoder.Decode("", 63025) & Math.Round(apileres.PultGEO(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
+            Dim PultT As String = TextDecoder.Decode("", 63640) & Math.Round(apileres.v(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
+            cap = cap & pstr & TextDecoder.Decode("", 58494) & PultT
+
+            pstr = TextDecoder.Decode("", 59870) & Math.Round(apileres.PallSTR(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
+            PultT = TextDecoder.Decode("", 62866) & Math.Round(apileres.PultSTR(loadcase), CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material
+            cap = cap & TextDecoder.Decode("", 58494) & pstr & TextDecoder.Decode("", 58494) & PultT
+
+            Dim xcoord As Integer = leftadj - g.MeasureString(cap, afont, BinaryResources.GetInt(41)).ToSize.Width * BinaryResources.GetDouble(17)
+            Dim ycoord As Integer = topadj
+            g.DrawString(cap, afont, purebrush, xcoord, ycoord)
+
+
+        End Sub
+
+        Public Shared Sub DrawShearsOnPlan(ByRef g As Graphics, rchi As Integer, ByRef a As PileResultCopier.StressPoint, ByRef gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef fpile As FootingModule.FootingPile, ByRef HI As Integer, ByRef p1 As Pen, ByRef Lload As Double, ByRef LoadScale As ProjectInfoHelper.ProjectInfo2, ByRef AxialLoadOff As Boolean)
+
+            'Use connection member input values instead
+            Dim fx As Double = fpile.Element.Pile.CoordX
+            Dim fy As Double = fpile.Element.Pile.CoordY
+            Dim Lx As Double, Ly As Double, LCAP As Double 'LCAP = is axial
+            Dim Langle As Double = GeometryHelpers.ToRadians(fpile.Element.Pile.AnglePlan)
+            Dim pAngle As Double = Langle - BinaryResources.GetDouble(12)
+            Lx = (a.PYpileRES(BinaryResources.GetInt(1)).b + a.PYpileRES(BinaryResources.GetInt(1)).ae) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Cos(Langle) + (a.PYpileRES(BinaryResources.GetInt(1)).f - a.PYpileRES(BinaryResources.GetInt(1)).af) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Cos(pAngle)
+            Ly = -(a.PYpileRES(BinaryResources.GetInt(1)).f - a.PYpileRES(BinaryResources.GetInt(1)).af) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Sin(pAngle) - (a.PYpileRES(BinaryResources.GetInt(1)).b + a.PYpileRES(BinaryResources.GetInt(1)).ae) * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle)) * Math.Sin(Langle)
+
+            If AxialLoadOff = False Then
+                LCAP = a.PYpileRES(BinaryResources.GetInt(1)).Paxial * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
+                Dim absdev As Double = a.PYpileRES(BinaryResources.GetInt(1)).Paxial * Math.Cos(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
+                If absdev <> BinaryResources.GetDouble(8) Then
+                    Lx += absdev * Math.Cos(Langle)
+                    Ly += -absdev * Math.Sin(Langle)
+                End If
+            Else
+                LCAP = a.PYpileRES(BinaryResources.GetInt(1)).Paxial
+            End If
+            Dim sxf As Integer = leftadj + (fx - gs.Xmin) * gs.XScale, syf As Integer = topadj + (gs.Ymax - fy) * gs.YScale
+            Dim drawloadmult As Double, paddloadmult As Double
+
+            Select Case HI
+                Case 2 'Lx
+                    drawloadmult = BinaryResources.GetDouble(8)
+
+                    If Lx < BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(10)
+                    paddloadmult = Math.Abs(Lx) * Lload
+                    Dim rstrtext As String = Math.Round(Math.Abs(Lx), LoadScale.Style) & LoadScale.Material
+                    If paddloadmult > BinaryResources.GetDouble(8) Then GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, p1, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                    'Ly
+                    drawloadmult = BinaryResources.GetDouble(12)
+                    If Ly > BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(10)
+                    paddloadmult = Math.Abs(Ly) * Lload
+                    rstrtext = Math.Round(Math.Abs(Ly), LoadScale.Style) & LoadScale.Material
+                    If paddloadmult > BinaryResources.GetDouble(8) Then GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, p1, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                Case 1 'xy
+                    Dim dY As Double = -Ly, dX As Double = BinaryResources.GetDouble(8), dZ As Double = BinaryResources.GetDouble(8)
+                    drawloadmult = GeometryHelpers.FindAnglefromX(Lx, dY, dX, dZ)
+                    paddloadmult = Math.Sqrt((Lx ^ BinaryResources.GetDouble(11)) + (Ly ^ BinaryResources.GetDouble(11)))
+                    Dim rstrtext As String = Math.Round(Math.Abs(paddloadmult), LoadScale.Style) & LoadScale.Material
+                    paddloadmult *= Lload
+                    If paddloadmult > BinaryResources.GetDouble(8) Then GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, p1, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                Case 3 'X
+                    drawloadmult = BinaryResources.GetDouble(8)
+                    If Lx < BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(10)
+                    paddloadmult = Math.Abs(Lx) * Lload
+                    Dim rstrtext As String = Math.Round(Math.Abs(Lx), LoadScale.Style) & LoadScale.Material
+                    If paddloadmult > BinaryResources.GetDouble(8) Then
+                        GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, p1, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                    End If
+                Case 4 'Y
+                    drawloadmult = BinaryResources.GetDouble(12)
+                    If Ly > BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(10)
+                    paddloadmult = Math.Abs(Ly) * Lload
+                    Dim rstrtext As String = Math.Round(Math.Abs(Ly), LoadScale.Style) & LoadScale.Material
+                    If paddloadmult > BinaryResources.GetDouble(8) Then
+                        GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, p1, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                    End If
+                Case 5 'Cap
+                    'Use side values and not discretized values
+                    Lx = a.PYpileRES(BinaryResources.GetInt(1)).b * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
+                    Ly = a.PYpileRES(BinaryResources.GetInt(1)).f * Math.Sin(GeometryHelpers.ToRadians(fpile.Element.Pile.Angle))
+                    drawloadmult = Langle
+                    If Lx < BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(10)
+                    paddloadmult = Math.Abs(Lx) * Lload
+                    Dim rstrtext As String = Math.Round(Math.Abs(Lx), LoadScale.Style) & LoadScale.Material
+                    If paddloadmult > BinaryResources.GetDouble(8) Then
+                        GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, p1, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                    End If
+                    drawloadmult = Langle + BinaryResources.GetDouble(12)
+                    If Ly > BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(398) 'InPlaneReverse..add minimum
+                    paddloadmult = Math.Abs(Ly) * Lload
+                    rstrtext = Math.Round(Math.Abs(Ly), LoadScale.Style) & LoadScale.Material
+                    If paddloadmult > BinaryResources.GetDouble(8) Then
+                        GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, Pens.Violet, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                    End If
+                Case 6
+                    Dim DrawTextLoad As String = TextDecoder.Decode("", 62900) & Math.Round(LCAP, LoadScale.Style) & LoadScale.Material
+                    Dim MaxLoadBasePoint As New PointF
+                    MaxLoadBasePoint.X = sxf - BinaryResources.GetInt(42)
+                    MaxLoadBasePoint.Y = syf + BinaryResources.GetInt(19)
+                    g.DrawString(DrawTextLoad, UnitConversions.LabelFont, Brushes.Black, MaxLoadBasePoint)
+            End Select
+            If ShowLeaderLines Then 'dimension line along plan
+                Dim DimensionLineAlongPlanOrientation As New Pen(Color.DarkCyan)
+                DimensionLineAlongPlanOrientation.DashStyle = Drawing2D.DashStyle.Dash
+                GraphDrawing2.DrawLeaderFrom(g, sxf, syf, BinaryResources.GetDouble(195), Langle, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), Math.Round(fpile.Element.Pile.AnglePlan) & TextDecoder.Decode("", 59087), DimensionLineAlongPlanOrientation, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+            End If
+        End Sub
+
+        Public Shared Sub DrawSpringReactionsOnPlan(ByRef g As Graphics, rchi As Integer, ByRef px As Double, ByRef py As Double, ByRef LxSpring As Double, ByRef LySpring As Double, ByRef LzSpring As Double, ByRef gs As GraphDrawing2.GraphSettings, ByVal leftadj As Double, ByVal topadj As Double, ByRef HI As Integer, ByRef CapPen As Pen, ByRef Lload As Double, ByRef LoadScale As ProjectInfoHelper.ProjectInfo2)
+            Dim fx As Double, fy As Double, fz As Double
+            Dim LCAP As Double = BinaryResources.GetDouble(8) 'LCAP = is axial' not needed
+            fx = LxSpring : fy = LySpring : fz = LzSpring
+            Dim sxf As Integer = leftadj + (px - gs.Xmin) * gs.XScale, syf As Integer = topadj + (gs.Ymax - py) * gs.YScale
+            Select Case HI
+                Case 2 'Lx
+                    Dim drawloadmult As Double = BinaryResources.GetDouble(8), paddloadmult As Double
+                    If fx < BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(10)
+                    paddloadmult = Math.Abs(fx) * Lload
+                    Dim rstrtext As String = Math.Round(Math.Abs(fx), LoadScale.Style) & LoadScale.Material
+                    If paddloadmult > BinaryResources.GetDouble(8) Then GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, CapPen, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                    drawloadmult = BinaryResources.GetDouble(12)
+                    If fy > BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(10)
+                    paddloadmult = Math.Abs(fy) * Lload
+                    rstrtext = Math.Round(Math.Abs(fy), LoadScale.Style) & LoadScale.Material
+                    If paddloadmult > BinaryResources.GetDouble(8) Then GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, CapPen, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                Case 1 'xy
+                    Dim dY As Double = -fy, dX As Double = BinaryResources.GetDouble(8), dZ As Double = BinaryResources.GetDouble(8)
+                    Dim drawloadmult As Double = GeometryHelpers.FindAnglefromX(fx, dY, dX, dZ)
+                    Dim paddloadmult As Double = Math.Sqrt((fx ^ BinaryResources.GetDouble(11)) + (fy ^ BinaryResources.GetDouble(11)))
+                    Dim rstrtext As String = Math.Round(Math.Abs(paddloadmult), LoadScale.Style) & LoadScale.Material
+                    paddloadmult *= Lload
+                    If paddloadmult > BinaryResources.GetDouble(8) Then GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, CapPen, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                Case 3 'X
+                    Dim drawloadmult As Double = BinaryResources.GetDouble(8), paddloadmult As Double
+                    If fx < BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(10)
+                    paddloadmult = Math.Abs(fx) * Lload
+                    Dim rstrtext As String = Math.Round(Math.Abs(fx), LoadScale.Style) & LoadScale.Material
+                    If paddloadmult > BinaryResources.GetDouble(8) Then GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, CapPen, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                Case 4 'Y
+                    Dim drawloadmult As Double, paddloadmult As Double
+                    drawloadmult = BinaryResources.GetDouble(12)
+                    If fy > BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(10)
+                    paddloadmult = Math.Abs(fy) * Lload
+                    Dim rstrtext As String = Math.Round(Math.Abs(fy), LoadScale.Style) & LoadScale.Material
+                    If paddloadmult > BinaryResources.GetDouble(8) Then GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, CapPen, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                Case 5 'Cap
+                    'Use side values and not discretized values
+                    fx = LxSpring : fy = LySpring
+                    Dim drawloadmult As Double = LCAP, paddloadmult As Double
+                    If fx < BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(10)
+                    paddloadmult = Math.Abs(fx) * Lload
+                    Dim rstrtext As String = Math.Round(Math.Abs(fx), LoadScale.Style) & LoadScale.Material
+                    If paddloadmult > BinaryResources.GetDouble(8) Then GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, CapPen, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                    drawloadmult = LCAP + BinaryResources.GetDouble(12)
+                    If fy > BinaryResources.GetDouble(8) Then drawloadmult += BinaryResources.GetDouble(398) 'InPlaneReverse..add minimum..need to become global pile diameter
+                    paddloadmult = Math.Abs(fy) * Lload
+                    rstrtext = Math.Round(Math.Abs(fy), LoadScale.Style) & LoadScale.Material
+                    If paddloadmult > BinaryResources.GetDouble(8) Then GraphDrawing2.DrawLeaderFrom(g, sxf, syf, paddloadmult, drawloadmult, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), rstrtext, Pens.Violet, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+                Case 6
+                    Dim DrawTextLoad As String = TextDecoder.Decode("", 58583) & Math.Round(Math.Abs(fz), LoadScale.Style) & LoadScale.Material
+                    Dim MaxLoadBasePoint As New PointF
+                    MaxLoadBasePoint.X = sxf - BinaryResources.GetInt(42)
+                    MaxLoadBasePoint.Y = syf + BinaryResources.GetInt(19)
+                    g.DrawString(DrawTextLoad, UnitConversions.LabelFont, Brushes.Black, MaxLoadBasePoint)
+            End Select
+            If ShowLeaderLines Then 'dimension line along plan
+                Dim DimensionLineAlongPlanOrientation As New Pen(Color.DarkCyan)
+                DimensionLineAlongPlanOrientation.DashStyle = Drawing2D.DashStyle.Dash
+                GraphDrawing2.DrawLeaderFrom(g, sxf, syf, BinaryResources.GetDouble(195), LCAP, BinaryResources.GetDouble(85), BinaryResources.GetDouble(8), Math.Round(Decimal.Zero) & TextDecoder.Decode("", 58211), DimensionLineAlongPlanOrientation, UnitConversions.LabelFont, BinaryResources.GetDouble(8))
+            End If
+        End Sub
+
+
+        Public Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef a As StripModel.StripResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByVal Lstr As String, ByRef negative_orientation As Boolean, ByRef drawvalues As Boolean)
+            'LOCAL MAXIMA AND MINIMA
+            Dim i As Integer, stepi As Integer, c2x As Integer, c2y As Integer
+            Dim p1 As Integer, p2 As Integer, p3 As Integer, p4 As Integer, br As New SolidBrush(Color.Black)
+
+            Dim yMult As Double = gs.XScale, xmult As Double = gs.YScale
+            Dim v1 As New Drawing2D.GraphicsPath
+
+            Try
+                stepi = leftX.GetUpperBound(BinaryResources.GetInt(1))
+                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.XCoordinates(stepi), a.YCoordinates(stepi), a.XCoordinates(BinaryResources.GetInt(1)), a.YCoordinates(BinaryResources.GetInt(1)))
+                pAngle += BinaryResources.GetDouble(12)
+
+                i = BinaryResources.GetInt(1)
+                p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                For i = BinaryResources.GetInt(1) To stepi
+                    p4 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p2 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    v1.AddLine(p1, p3, p2, p4)
+                    c2y = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    c2x = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    v1.AddLine(p2, p4, c2x, c2y)
+                    p1 = c2x : p3 = c2y
+                Next
+                i = stepi
+                p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + L * Math.Sin(pAngle) * xmult
+                p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - L * Math.Cos(pAngle) * yMult
+                v1.AddLine(p2, p4, p1, p3)
+                v1.CloseFigure()
+
+                Dim usealpha As Integer = Math.Max(UnitConversions.CutoffDepth, BinaryResources.GetDouble(288))
+                br.Color = GraphDrawing2.ReturnColor(UnitConversions.ShowGridNumbers, usealpha, SolidBrushParam.Color)
+                g.FillPath(br, v1)
+                g.DrawPath(MyPen, v1)
+            Catch ex As Exception
+
+            End Try
+            If drawvalues Then
+                PlotValuesLocalMaximaMin(g, a, gs, rchi, leftadj, topadj, SolidBrushParam, MyPen, L, leftX, rightX, cd, Lstr, negative_orientation)
+            End If
+        End Sub
+        Public Shared Sub PlotValuesLocalMaximaMin(ByRef g As Graphics, ByRef a As StripModel.StripResults, ByVal gs As GraphDrawing2.GraphSettings, ByVal rchi As Double, ByVal leftadj As Double, ByVal topadj As Double, ByRef SolidBrushParam As SolidBrush, ByVal MyPen As Pen, ByRef L As Double, ByRef leftX() As Double, ByRef rightX() As Double, ByVal cd As Integer, ByRef Lstr As String, ByRef negative_orientation As Boolean)
+            'LOCAL MAXIMA AND MINIMA
+            Dim i As Integer, stepi As Integer
+            Dim p1 As Integer, p3 As Integer
+
+            Dim yMult As Double = gs.XScale, xmult As Double = gs.YScale
+
+            Dim midstr As String
+            Try
+                stepi = a.YCoordinates.GetUpperBound(BinaryResources.GetInt(1))
+                Dim pAngle As Double = GeometryHelpers.FindAnglefromX(a.XCoordinates(stepi), a.YCoordinates(stepi), a.XCoordinates(BinaryResources.GetInt(1)), a.YCoordinates(BinaryResources.GetInt(1)))
+                pAngle += BinaryResources.GetDouble(12)
+                If Not negative_orientation Then
+                    'store peak positive values
+                    For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
+                        If (Math.Abs(leftX(i)) > Math.Abs(leftX(i - BinaryResources.GetInt(0))) And Math.Abs(leftX(i)) > Math.Abs(leftX(i + BinaryResources.GetInt(0)))) AndAlso (If(i = BinaryResources.GetInt(0), 1, 0) = BinaryResources.GetInt(1) Or Math.Abs(leftX(i)) > Math.Abs(rightX(i - BinaryResources.GetInt(0)))) Then
+                            p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            midstr = Math.Round(leftX(i), cd) & Lstr
+                            g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                        End If
+                    Next
+                    i = BinaryResources.GetInt(1)
+                    p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    If If(rightX(i) = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) And If(Not (Math.Abs(rightX(BinaryResources.GetInt(1))) >= Math.Abs(leftX(BinaryResources.GetInt(0)))), 1, 0) = BinaryResources.GetInt(1) Then
+                        midstr = Math.Round(rightX(i), cd) & Lstr
+                        g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                    End If
+                    i = stepi
+                    p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    If rightX(i) <> BinaryResources.GetDouble(8) Then
+                        midstr = Math.Round(rightX(i), cd) & Lstr
+                        g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                    End If
+                Else
+                    'store negative values
+                    i = BinaryResources.GetInt(1)
+                    p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    midstr = Math.Round(rightX(i), cd) & Lstr
+                    g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                    For i = BinaryResources.GetInt(0) To stepi - BinaryResources.GetInt(0)
+                        If leftX(i) <> rightX(i) Then
+                            p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            midstr = Math.Round(leftX(i), cd) & Lstr
+                            g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                            p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + rightX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                            p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - rightX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                            midstr = Math.Round(rightX(i), cd) & Lstr
+                            g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+                        End If
+                    Next
+                    i = stepi
+                    p3 = topadj + (gs.Ymax - a.YCoordinates(i)) * xmult + leftX(i) * rchi * Math.Sin(pAngle) + L * Math.Sin(pAngle) * xmult
+                    p1 = leftadj + (a.XCoordinates(i) - gs.Xmin) * yMult - leftX(i) * rchi * Math.Cos(pAngle) - L * Math.Cos(pAngle) * yMult
+                    midstr = Math.Round(leftX(i), cd) & Lstr
+                    g.DrawString(midstr, UnitConversions.TitleFont, System.Drawing.Brushes.Black, p1, p3)
+
+
+                End If
+            Catch ex As Exception
+
+            End Try
+
+        End Sub
+    End Class
+
+End Module

@@ -1,0 +1,6 @@
+Public Class LatinHypercube
+    Public NumberofSamples As Integer
+
+    Public current
+
+End Class

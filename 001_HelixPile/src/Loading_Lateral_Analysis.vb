@@ -1,0 +1,3 @@
+Public Class Loading_Lateral_Analysis
+
+End Class

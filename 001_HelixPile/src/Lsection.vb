@@ -1,0 +1,30 @@
+Public Class Lsection
+    Public LowerBound As Single 'Length Unit
+    Public UpperBound As Single
+    Public Increment As Single 'length of the section
+    Public NonHelicalIndex As Integer
+    Public IsTampered As Boolean
+    Public PreviousSection As Integer 'Section inde (in the array) of the leader of the tamper 
+    Sub New(Optional ByVal h = 3, Optional ByVal SecIndex = 0)
+        LowerBound = NumericConstants.GetFloat(20)
+        UpperBound = h
+        Increment = h
+        NonHelicalIndex = SecIndex
+    End Sub
+    Sub New(ByRef li As Double, ByRef lf As Double, ByRef dl As Double, ByRef secindex As Double)
+        Me.LowerBound = li
+        Me.UpperBound = lf
+        Me.Increment = dl
+        Me.NonHelicalIndex = secindex
+    End Sub
+    Public Function clone()
+        Return New Lsection(0, 0) With {.LowerBound = LowerBound, .UpperBound = UpperBound, .Increment = Increment, .NonHelicalIndex = NonHelicalIndex, .PreviousSection = PreviousSection, .IsTampered = IsTampered}
+    End Function
+    Public Function isWithIn(ByVal x)
+        If Math.Round(x, NumericConstants.GetInt(17)) >= Math.Round(LowerBound, NumericConstants.GetInt(17)) And Math.Round(x, NumericConstants.GetInt(17)) <= Math.Round(UpperBound, NumericConstants.GetInt(17)) Then
+            Return True
+        Else
+            Return False
+        End If
+    End Function
+End Class

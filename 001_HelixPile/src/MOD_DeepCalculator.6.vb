@@ -1,0 +1,446 @@
+Imports DeepEXLink
+Imports TriaxialDll
+Imports DeepExUI
+Imports TriaxialDll.Soils_Engineering
+Partial Module MOD_DeepCalculator
+    Partial Public Class DeepCalculatorSimple
+
+        Public Shared Sub SetRightSideSprings(ByRef MyB As MOD_BoringClass.Boring, ByRef MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyST As List(Of MOD_StageClass.Stage), ByRef UserSoilCode1 As MOD_SoilCodes.General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of MODsoils.Soil), ByRef SUPROFS As List(Of MOD_SuProfile.SuProfile))
+            Dim nLayers As Integer
+            Dim KayRI As Integer
+            Dim nn As Integer
+            Dim ii As Integer
+            Dim n1 As Double
+            Dim n2 As Double
+            ' Dividing by Fac2 multiplies by ConvC, so every "/ Fac2" below converts by ConvC.
+            Dim Fac2 = 1.0# / DS.ProjectInfo.ConvC
+            Dim Fac3 As Double
+            Dim Fac4 = Math.Pow(DS.ProjectInfo.ConvLD, 2.0#)
+            Dim strLength As Double
+            Dim strAngle As Double
+            Dim UseSuProfile As Boolean
+            ' Su profiles apply only when the design section has at least one profile tag, and
+            ' then only to springs this stage made undrained.
+            If DS.SuProfileTags.Count > 0 Then UseSuProfile = True
+            nLayers = MyB.Nlayers()
+            KayRI = 1
+            ' Only the single layer case is wrapped in Try and reports errors in a message box.
+            ' Exceptions in the multi-layer passes reach the caller.
+            Select Case nLayers
+                Case Is = 1
+                    Try
+                        nn = MyW.Nd()
+                        ' Nd is the last node index, so the loop is inclusive.
+                        For ii = 0 To nn
+                            Dim IsUndrained As Boolean
+                            MyW.SpRI(ii).SoilIndex(MyN) = MyB.MyLayers(KayRI).LayerIndx
+                            MyW.SpRJ(ii).SoilIndex(MyN) = MyB.MyLayers(KayRI).LayerIndx
+                            MyW.SpRI(ii).LayerIndex(MyN) = 1
+                            MyW.SpRJ(ii).LayerIndex(MyN) = 1
+                            ' Soils that are not type 1 always start drained for this stage.
+                            If MySoils(MyB.MyLayers(KayRI).LayerIndx).SoilType <> 1 Then
+                                MyW.SpRI(ii).InitialUndrained(MyN) = False
+                                MyW.SpRJ(ii).InitialUndrained(MyN) = False
+                            Else
+                                MyW.SpRI(ii).InitialUndrained(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).IsUndrained
+                                MyW.SpRJ(ii).InitialUndrained(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).IsUndrained
+                            End If
+                            n1 = 1.0#
+                            n2 = 1.0#
+                            Fac3 = 1.0#
+                            strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).c / Fac2
+                            ' Stage codes apply only when the stage uses a code, the soil takes
+                            ' part in variation, and multiple codes are off. With multiple codes
+                            ' on, the user code's first case is used whether or not SoilCode_Use
+                            ' is set.
+                            If MyST(MyN).SoilCode_Use = True And MySoils(MyB.MyLayers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
+                                n2 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
+                                n1 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
+                                Fac3 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
+                                ' Factored friction angle in radians, atan(tan(FR)/F_Fr). For
+                                ' example, FR = 30 and F_Fr = 1.25 give tan 30 = 0.577, then
+                                ' 0.462, then about 24.8 degrees.
+                                strAngle = Math.Atan(Math.Tan(Soils(MyB.MyLayers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
+                            ElseIf MySoils(MyB.MyLayers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
+                                n2 = UserSoilCode1.S(0).F_Su
+                                n1 = UserSoilCode1.S(0).F_C
+                                Fac3 = UserSoilCode1.S(0).F_Fr
+                                strAngle = Math.Atan(Math.Tan(Soils(MyB.MyLayers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
+                            Else
+                                strAngle = MySoils(MyB.MyLayers(KayRI).LayerIndx).FR * Math.PI / 180
+                                strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).c / Fac2
+                            End If
+                            ' Only type 1 soils get this spring type and the undrained mode
+                            ' choice. Every other type has its cohesion divided by n1 and keeps
+                            ' its drained friction angle.
+                            If MySoils(MyB.MyLayers(KayRI).LayerIndx).SoilType = 1 Then
+                                MyW.SpRI(ii).SoilType(MyN) = MOD_SoilSpring.SoilSpring.SoilSpringType.S_Undrained_SoftRock_FullyDrained
+                                MyW.SpRJ(ii).SoilType(MyN) = MOD_SoilSpring.SoilSpring.SoilSpringType.S_Undrained_SoftRock_FullyDrained
+                                Select Case MyST(MyN).UndrainedAnalysis
+                                    Case Is = 0 ' strength of soil or rock
+                                        strLength /= n1
+                                    Case Is = 1
+                                        strAngle = 0.0#
+                                        ' Undrained strength is Su times ConvC divided by the Su
+                                        ' factor. For example, Su = 50, ConvC = 1 and n2 = 1.4
+                                        ' give 35.7. The friction angle is zeroed so only this
+                                        ' strength acts.
+                                        strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).Su / (Fac2 * n2)
+                                        IsUndrained = True
+                                    Case Is = 2
+                                        ' Mode 2 makes undrained only those type 1 soils flagged
+                                        ' IsUndrained. Other type 1 soils keep the drained angle
+                                        ' and cohesion computed above.
+                                        If MySoils(MyB.MyLayers(KayRI).LayerIndx).IsUndrained Then
+                                            strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).Su / (Fac2 * n2)
+                                            strAngle = 0.0#
+                                            IsUndrained = True
+                                        End If
+                                    Case Is = 3
+                                        ' Mode 3 keeps a friction angle, using FRu reduced by the
+                                        ' Su factor n2 rather than F_Fr, alongside the factored
+                                        ' Su.
+                                        strAngle = Math.Atan(Math.Tan(Soils(MyB.MyLayers(KayRI).LayerIndx).FRu * Math.PI / 180.0#) / n2)
+                                        strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).Su / (n2 * Fac2)
+                                End Select
+                            Else
+                                strLength /= n1
+                            End If
+                            ' Type 5 soils with a rock strength model pass their angle and
+                            ' strength through the Hoek-Brown conversion before they are stored.
+                            If MySoils(MyB.MyLayers(KayRI).LayerIndx).SoilType = 5 Then
+                                If MySoils(MyB.MyLayers(KayRI).LayerIndx).RockStrengthModel > 0 Then
+                                    ' Runs after the code factors are set, so the rock conversion
+                                    ' receives the factored n2, the current angle and strength,
+                                    ' and this stage's vertical stress SvR(ii, MyN).
+                                    MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.MyLayers(KayRI).LayerIndx), MyW.SvR(ii, MyN), n2, strAngle, strLength)
+                                End If
+                            End If
+                            MyW.SpRI(ii).SoilIndex(MyN) = MyB.MyLayers(KayRI).LayerIndx
+                            MyW.SpRJ(ii).Fr(MyN) = strAngle
+                            MyW.SpRJ(ii).c(MyN) = strLength
+                            MyW.SpRI(ii).Fr(MyN) = strAngle
+                            MyW.SpRI(ii).c(MyN) = strLength
+                            MyW.SpRI(ii).Bond(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).BondConcreteWalls
+                            MyW.SpRJ(ii).Bond(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).BondConcreteWalls
+                            MyW.SpRI(ii).gT(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).gt / Fac2
+                            MyW.SpRI(ii).gD(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).gd / Fac2
+                            ' e50 is divided by 100, so an input of 0.5 is stored as 0.005.
+                            MyW.SpRI(ii).e50(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).e50 / 100.00#
+                            ' The subgrade modulus takes the strength conversion and the square of
+                            ' ConvLD. For example, ConvC = 2 and ConvLD = 3 scale kReese by 18.
+                            MyW.SpRI(ii).k(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).kReese / Fac2 * Fac4
+                            ' OCR is written to index 0, not to stage MyN, so each stage
+                            ' overwrites the same slot.
+                            MyW.SpRI(ii).OCR(0) = MyB.MyLayers(KayRI).OCR
+                            MyW.SpRI(ii).Ko(MyN) = MyB.MyLayers(KayRI).Ko
+                            ' The Su profile adjustment is called with the spring, its soil and
+                            ' layer, the node elevation and the Su factor n2, after the spring's
+                            ' strength has been written.
+                            If UseSuProfile = True Then
+                                If IsUndrained = True Then
+                                    AdjustForSoilSpringSuProfiles(MyW.SpRI(ii), MySoils(MyB.MyLayers(KayRI).LayerIndx), MyB.MyLayers(KayRI).LayerIndx, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                                End If
+                            End If
+                            MyW.SpRJ(ii).SoilIndex(MyN) = MyB.MyLayers(KayRI).LayerIndx
+                            ' SpRJ copies these values from SpRI, so they must stay after the SpRI
+                            ' assignments above.
+                            MyW.SpRJ(ii).gT(MyN) = MyW.SpRI(ii).gT(MyN)
+                            MyW.SpRJ(ii).gD(MyN) = MyW.SpRI(ii).gD(MyN)
+                            MyW.SpRJ(ii).e50(MyN) = MyW.SpRI(ii).e50(MyN)
+                            MyW.SpRJ(ii).k(MyN) = MyW.SpRI(ii).k(MyN)
+                            MyW.SpRJ(ii).OCR(0) = MyB.MyLayers(KayRI).OCR
+                            MyW.SpRJ(ii).Ko(MyN) = MyW.SpRI(ii).Ko(MyN)
+                            MyW.SpRI(ii).Kx(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).Kz
+                            MyW.SpRJ(ii).Kx(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).Kz
+                            MyW.SpRI(ii).SoilIndex(MyN) = MyB.MyLayers(KayRI).LayerIndx
+                            MyW.nPoissonI(ii) = MySoils(MyB.MyLayers(KayRI).LayerIndx).v
+                            MyW.nPoissonJ(ii) = MySoils(MyB.MyLayers(KayRI).LayerIndx).v
+                            MyW.SpRI(ii).fDM7 = MySoils(MyB.MyLayers(KayRI).LayerIndx).f
+                            MyW.SpRJ(ii).fDM7 = MySoils(MyB.MyLayers(KayRI).LayerIndx).f
+                        Next
+                    Catch ex As Exception
+                        MsgBox(ex.ToString, , lstr(5281))
+                    End Try
+                Case Is > 1
+                    KayRI = 1
+                    nn = MyW.Nd()
+                    For ii = 0 To nn
+                        Dim IsUndrained As Boolean
+                        ' The J spring pass uses a strict upper bound, so a node lying exactly at
+                        ' the top elevation of the next layer is given to that lower layer. KayRI
+                        ' moves down at most one layer per node, which assumes RES.EL falls as ii
+                        ' rises.
+                        If KayRI + 1 <= nLayers Then
+                            If MyW.RES.EL(ii) < MyB.MyLayers(KayRI).EL And MyW.RES.EL(ii) > MyB.MyLayers(KayRI + 1).EL Then KayRI = KayRI
+                            If MyW.RES.EL(ii) <= MyB.MyLayers(KayRI + 1).EL Then KayRI = 1 + KayRI
+                        End If
+                        ' Clamps the layer pointer so MyLayers is never read past the last layer
+                        ' at depths below the boring.
+                        KayRI = Math.Min(KayRI, nLayers)
+                        If MySoils(MyB.MyLayers(KayRI).LayerIndx).SoilType = 1 Then
+                            MyW.SpRJ(ii).InitialUndrained(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).IsUndrained
+                        End If
+
+                        MyW.SpRJ(ii).SoilIndex(MyN) = MyB.MyLayers(KayRI).LayerIndx
+                        MyW.SpRJ(ii).LayerIndex(MyN) = KayRI
+                        n1 = 1.0#
+                        n2 = 1.0#
+                        Fac3 = 1.0#
+                        ' Cohesion is converted to output units here, but the F_C factor n1 is not
+                        ' yet applied. It is divided out once, further down, according to soil
+                        ' type. When no code applies, n1 stays 1 and that division changes
+                        ' nothing.
+                        strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).c / Fac2
+                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.MyLayers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
+                            n2 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
+                            n1 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
+                            Fac3 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.MyLayers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
+                        ElseIf MySoils(MyB.MyLayers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
+                            n2 = UserSoilCode1.S(0).F_Su
+                            n1 = UserSoilCode1.S(0).F_C
+                            Fac3 = UserSoilCode1.S(0).F_Fr
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.MyLayers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
+                        Else
+                            strAngle = MySoils(MyB.MyLayers(KayRI).LayerIndx).FR * Math.PI / 180
+                            strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).c / Fac2
+                        End If
+
+                        If MySoils(MyB.MyLayers(KayRI).LayerIndx).SoilType = 1 Then
+                            MyW.SpRJ(ii).SoilType(MyN) = MOD_SoilSpring.SoilSpring.SoilSpringType.S_Undrained_SoftRock_FullyDrained
+                            Select Case MyST(MyN).UndrainedAnalysis
+                                Case Is = 0 ' strength of soil or rock
+                                    strLength /= n1
+                                Case Is = 1
+                                    strAngle = 0.0#
+                                    strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).Su / (n2 * Fac2)
+                                    IsUndrained = True
+                                Case Is = 2
+                                    If MySoils(MyB.MyLayers(KayRI).LayerIndx).IsUndrained Then
+                                        strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).Su / (n2 * Fac2)
+                                        strAngle = 0.0#
+                                        IsUndrained = True
+                                    End If
+                                Case Is = 3
+
+                                    strAngle = Math.Atan(Math.Tan(Soils(MyB.MyLayers(KayRI).LayerIndx).FRu * Math.PI / 180.0#) / n2)
+                                    strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).Su / (n2 * Fac2)
+
+                            End Select
+                        Else
+                            strLength /= n1
+                        End If
+                        If MySoils(MyB.MyLayers(KayRI).LayerIndx).SoilType = 5 Then
+                            If MySoils(MyB.MyLayers(KayRI).LayerIndx).RockStrengthModel > 0 Then
+                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.MyLayers(KayRI).LayerIndx), MyW.SvR(ii, MyN), n2, strAngle, strLength)
+                            End If
+                        End If
+                        MyW.SpRJ(ii).Fr(MyN) = strAngle
+                        MyW.SpRJ(ii).c(MyN) = strLength
+                        MyW.SpRJ(ii).Bond(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).BondConcreteWalls
+                        MyW.SpRJ(ii).SoilIndex(MyN) = MyB.MyLayers(KayRI).LayerIndx
+                        MyW.SpRJ(ii).gT(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).gt / Fac2
+                        MyW.SpRJ(ii).gD(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).gd / Fac2
+                        MyW.SpRJ(ii).e50(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).e50 / 100.00#
+                        MyW.SpRJ(ii).k(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).kReese / Fac2 * Fac4
+                        MyW.SpRJ(ii).OCR(0) = MyB.MyLayers(KayRI).OCR
+                        MyW.SpRJ(ii).Ko(MyN) = MyB.MyLayers(KayRI).Ko
+                        MyW.SpRJ(ii).fDM7 = MySoils(MyB.MyLayers(KayRI).LayerIndx).f
+                        MyW.SpRJ(ii).Kx(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).Kz
+                        MyW.nPoissonJ(ii) = MySoils(MyB.MyLayers(KayRI).LayerIndx).v
+                        If UseSuProfile = True Then
+                            If IsUndrained = True Then
+                                AdjustForSoilSpringSuProfiles(MyW.SpRJ(ii), MySoils(MyB.MyLayers(KayRI).LayerIndx), MyB.MyLayers(KayRI).LayerIndx, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                            End If
+                        End If
+                    Next
+                    KayRI = 1
+                    nn = MyW.Nd()
+                    For ii = 0 To nn
+                        Dim IsUndrained As Boolean
+                        If KayRI + 1 <= nLayers Then
+                            If MyW.RES.EL(ii) < MyB.MyLayers(KayRI).EL And MyW.RES.EL(ii) >= MyB.MyLayers(KayRI + 1).EL Then KayRI = KayRI
+                            If MyW.RES.EL(ii) < MyB.MyLayers(KayRI + 1).EL Then KayRI = 1 + KayRI
+                        End If
+                        KayRI = Math.Min(KayRI, nLayers)
+                        MyW.SpRI(ii).SoilIndex(MyN) = MyB.MyLayers(KayRI).LayerIndx
+                        MyW.SpRI(ii).LayerIndex(MyN) = KayRI
+                        If MySoils(MyB.MyLayers(KayRI).LayerIndx).SoilType <> 1 Then
+                            MyW.SpRI(ii).InitialUndrained(MyN) = False
+                        Else
+                            MyW.SpRI(ii).InitialUndrained(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).IsUndrained
+                        End If
+
+                        n1 = 1.0#
+                        n2 = 1.0#
+                        Fac3 = 1.0#
+                        strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).c / Fac2
+                        If MyST(MyN).SoilCode_Use = True And MySoils(MyB.MyLayers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
+                            n2 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
+                            n1 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
+                            Fac3 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.MyLayers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
+                        ElseIf MySoils(MyB.MyLayers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
+                            n2 = UserSoilCode1.S(0).F_Su
+                            n1 = UserSoilCode1.S(0).F_C
+                            Fac3 = UserSoilCode1.S(0).F_Fr
+                            strAngle = Math.Atan(Math.Tan(Soils(MyB.MyLayers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
+                        Else
+                            strAngle = MySoils(MyB.MyLayers(KayRI).LayerIndx).FR * Math.PI / 180
+                            strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).c / Fac2
+                        End If
+
+                        If MySoils(MyB.MyLayers(KayRI).LayerIndx).SoilType = 1 Then
+                            MyW.SpRI(ii).SoilType(MyN) = MOD_SoilSpring.SoilSpring.SoilSpringType.S_Undrained_SoftRock_FullyDrained
+                            Select Case MyST(MyN).UndrainedAnalysis
+                                Case Is = 0 ' strength of soil or rock
+                                    strLength /= n1
+                                Case Is = 1
+                                    strAngle = 0.0#
+                                    strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).Su / (Fac2 * n2)
+                                    IsUndrained = True
+                                Case Is = 2
+                                    If MySoils(MyB.MyLayers(KayRI).LayerIndx).IsUndrained Then
+                                        strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).Su / (Fac2 * n2)
+                                        strAngle = 0.0#
+                                        IsUndrained = True
+                                    End If
+                                Case Is = 3
+
+                                    strAngle = Math.Atan(Math.Tan(Soils(MyB.MyLayers(KayRI).LayerIndx).FRu * Math.PI / 180.0#) / n2)
+                                    strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).Su / (n2 * Fac2)
+
+                            End Select
+                        Else
+                            strLength /= n1
+                        End If
+                        If MySoils(MyB.MyLayers(KayRI).LayerIndx).SoilType = 5 Then
+                            If MySoils(MyB.MyLayers(KayRI).LayerIndx).RockStrengthModel > 0 Then
+                                MOD_HoekBrown.HoekBrownConverter.SetFrictionAndCohesion(MySoils(MyB.MyLayers(KayRI).LayerIndx), MyW.SvR(ii, MyN), n2, strAngle, strLength)
+                            End If
+                        End If
+
+                        MyW.SpRI(ii).Fr(MyN) = strAngle
+                        MyW.SpRI(ii).c(MyN) = strLength
+                        MyW.SpRI(ii).Bond(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).BondConcreteWalls
+                        MyW.SpRI(ii).SoilIndex(MyN) = MyB.MyLayers(KayRI).LayerIndx
+                        MyW.SpRI(ii).gT(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).gt / Fac2
+                        MyW.SpRI(ii).gD(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).gd / Fac2
+                        MyW.SpRI(ii).e50(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).e50 / 100.00#
+                        MyW.SpRI(ii).k(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).kReese / Fac2 * Fac4
+                        MyW.SpRI(ii).OCR(0) = MyB.MyLayers(KayRI).OCR
+                        MyW.SpRI(ii).Ko(MyN) = MyB.MyLayers(KayRI).Ko
+                        MyW.SpRI(ii).fDM7 = MySoils(MyB.MyLayers(KayRI).LayerIndx).f
+                        MyW.SpRI(ii).Kx(MyN) = MySoils(MyB.MyLayers(KayRI).LayerIndx).Kz
+                        MyW.nPoissonI(ii) = MySoils(MyB.MyLayers(KayRI).LayerIndx).v
+                        If UseSuProfile = True Then
+                            If IsUndrained = True Then
+                                AdjustForSoilSpringSuProfiles(MyW.SpRI(ii), MySoils(MyB.MyLayers(KayRI).LayerIndx), MyB.MyLayers(KayRI).LayerIndx, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                            End If
+                        End If
+                    Next
+            End Select
+        End Sub
+        ''' <summary>
+        ''' Picks one SPT record for the design section and applies it to all stages. It returns
+        ''' silently when the list is missing or empty, the index is negative, or no soil equations
+        ''' are given.
+        ''' </summary>
+        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As MOD_Soil_Equations.Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection, ByRef UserSoilCode1 As MOD_SoilCodes.General_SoilCode, ByRef MySPT As List(Of MOD_SPT.SPT_Record))
+            If MySPT Is Nothing Then Exit Sub
+            If MySPT.Count = 0 Then Exit Sub
+            If DS.SPTindex < 0 Then Exit Sub
+            If SL_EQ Is Nothing Then Exit Sub
+            ' An index past the end is clamped to the last record and written back to DS. For
+            ' example, an index of 5 with 3 records becomes 2.
+            DS.SPTindex = Math.Min(DS.SPTindex, MySPT.Count - 1)
+            SetUp_SoilSpringStrengthsSPT_DS(MyW, SL_EQ, IsRad, MyI, DS, UserSoilCode1, MySPT(DS.SPTindex))
+        End Sub
+        ''' <summary>
+        ''' Applies one SPT record to every stage from 0 to GetNumberOfStages inclusive. Only the
+        ''' first stage's UseMultipleCodes decides the path. When it is set, all stages share
+        ''' UserSoilCode1. Otherwise each stage loads its own temporary code into basecode1, and
+        ''' that one object is refilled for every stage.
+        ''' </summary>
+        Public Shared Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As MOD_Soil_Equations.Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection, ByRef UserSoilCode1 As MOD_SoilCodes.General_SoilCode, ByRef MySPT As MOD_SPT.SPT_Record)
+
+            Dim Ncodes As Integer
+            Dim Nstages As Integer
+            Dim MyN1 As Integer
+            Dim basecode1 As MOD_SoilCodes.General_SoilCode
+
+            Ncodes = 0
+            basecode1 = New MOD_SoilCodes.General_SoilCode(Ncodes)
+            If DS.Stages(0).UseMultipleCodes Then
+                Nstages = DS.GetNumberOfStages
+                For MyN1 = 0 To Nstages
+                    SetUp_SoilSpringStrengthsSPT(MyW, MySPT, SL_EQ, IsRad, MyI, UserSoilCode1, MyN1)
+                Next
+            Else
+                Nstages = DS.GetNumberOfStages
+                For MyN1 = 0 To Nstages
+                    DS.Return_TempUserCode(MyN1, 0, basecode1)
+                    SetUp_SoilSpringStrengthsSPT(MyW, MySPT, SL_EQ, IsRad, MyI, basecode1, MyN1)
+                Next
+            End If
+        End Sub
+        ''' <summary>
+        ''' CPT strengths are skipped when there is no log list, the index is negative, there are no
+        ''' soil equations, or CPT_AnalysisMode is 0. The index is clamped and stored back on DS,
+        ''' and the whole log list is passed on.
+        ''' </summary>
+        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As MOD_Soil_Equations.Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection, ByRef UserSoilCode1 As MOD_SoilCodes.General_SoilCode, ByRef MyCPT As List(Of MOD_ImportCPT.CPTlog), ByRef MySoils As List(Of MODsoils.Soil), ByRef Borings As List(Of MOD_BoringClass.Boring))
+
+            If MyCPT Is Nothing Then Exit Sub
+            If DS.CPTindex < 0 Then Exit Sub
+            If SL_EQ Is Nothing Then Exit Sub
+            If SL_EQ.CPT_AnalysisMode = 0 Then Exit Sub
+            DS.CPTindex = Math.Min(DS.CPTindex, MyCPT.Count - 1)
+
+            Call SetUp_SoilSpringStrengthsCPT_DS2(MyW, SL_EQ, IsRad, MyI, DS, UserSoilCode1, MyCPT, MySoils, Borings)
+
+        End Sub
+        ''' <summary>
+        ''' Same stage and code selection as the SPT version: the first stage's UseMultipleCodes
+        ''' picks between the shared user code and a per-stage temporary code in a single reused
+        ''' object. Each stage also passes its own Stage object.
+        ''' </summary>
+        Public Shared Sub SetUp_SoilSpringStrengthsCPT_DS2(ByRef MyW As MOD_WallResults.WallResults, ByRef SL_EQ As MOD_Soil_Equations.Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection, ByRef UserSoilCode1 As MOD_SoilCodes.General_SoilCode, ByRef MyCPT As List(Of MOD_ImportCPT.CPTlog), ByRef MySoils As List(Of MODsoils.Soil), ByRef Borings As List(Of MOD_BoringClass.Boring))
+            Dim Ncodes As Integer
+            Dim Nstages As Integer
+            Dim MyN1 As Integer
+            Dim basecode1 As MOD_SoilCodes.General_SoilCode
+
+            Ncodes = 0
+            basecode1 = New MOD_SoilCodes.General_SoilCode(Ncodes)
+            If DS.Stages(0).UseMultipleCodes Then
+                Nstages = DS.GetNumberOfStages
+                For MyN1 = 0 To Nstages
+                    Setup_SoilSpringStrengthsCPT(MyW, SL_EQ, IsRad, MyI, DS, UserSoilCode1, MyCPT, MyN1, MySoils, DS.Stages(MyN1), Borings)
+                Next
+            Else
+                Nstages = DS.GetNumberOfStages
+                For MyN1 = 0 To Nstages
+                    DS.Return_TempUserCode(MyN1, 0, basecode1)
+                    Setup_SoilSpringStrengthsCPT(MyW, SL_EQ, IsRad, MyI, DS, basecode1, MyCPT, MyN1, MySoils, DS.Stages(MyN1), Borings)
+                Next
+            End If
+        End Sub
+        Public Shared Sub SetUp_SoilSpringStrengthsSPT(ByRef MyW As MOD_WallResults.WallResults, ByRef MySPT As MOD_SPT.SPT_Record, ByRef SL_EQ As MOD_Soil_Equations.Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef MyN As Integer)
+            Dim Upto As Integer
+            Dim IE As Integer
+            ' IE starts at -1 once, and the same variable is passed to every spring call for this
+            ' stage.
+            IE = -1
+            Upto = MyW.RES.EL.GetUpperBound(0)
+            For ii As Integer = 0 To Upto
+                If MyW.SpLI(ii).IsActive(MyN) Then Setup_SoilSpringStrengthSPT(MyW.RES.EL(ii), MyW.SpLI(ii), MySPT, MyN, SL_EQ, tempUserCode, MyW.SvL(ii, 0), IsRad, MyI, MyW.SvL(ii, MyN), IE)
+                If MyW.SpLJ(ii).IsActive(MyN) Then Setup_SoilSpringStrengthSPT(MyW.RES.EL(ii), MyW.SpLJ(ii), MySPT, MyN, SL_EQ, tempUserCode, MyW.SvL(ii, 0), IsRad, MyI, MyW.SvL(ii, MyN), IE)
+                If MyW.SpRI(ii).IsActive(MyN) Then Setup_SoilSpringStrengthSPT(MyW.RES.EL(ii), MyW.SpRI(ii), MySPT, MyN, SL_EQ, tempUserCode, MyW.SvR(ii, 0), IsRad, MyI, MyW.SvR(ii, MyN), IE)
+                If MyW.SpRJ(ii).IsActive(MyN) Then Setup_SoilSpringStrengthSPT(MyW.RES.EL(ii), MyW.SpRJ(ii), MySPT, MyN, SL_EQ, tempUserCode, MyW.SvR(ii, 0), IsRad, MyI, MyW.SvR(ii, MyN), IE)
+            Next
+
+        End Sub
+    End Class
+End Module

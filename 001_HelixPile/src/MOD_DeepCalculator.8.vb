@@ -1,0 +1,548 @@
+Imports STRUCTLIB
+Imports HELPER_Symbolic
+Imports HelixPile.DeepCalculatorSimple.MeshPrepSimple
+Imports HelixPile.DeepCalculatorSimple.SoilSpring_SimplifiedMesh
+Imports HelixPile.MOD_ConstraintClass
+Imports HelixPile.MOD_WaterPressure
+Imports HelixPile.MODwater
+Imports HelixPile.MOD_WallResults
+Partial Module MOD_DeepCalculator
+
+
+    Partial Public Class DeepCalculatorSimple
+
+
+
+        ''' <summary>
+        ''' Fills left, then right, spring properties for every stage, then sets activation and
+        ''' submerged flags per stage. Stage indices 0 to MyST.Count - 1 are used throughout, so
+        ''' every per-stage array on the springs must hold that many entries.
+        ''' </summary>
+        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines_WitZones(ByVal MyB1 As MOD_BoringClass.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+
+            Dim Myi, Myj As Integer
+
+            Dim B As New MOD_BoringClass.Boring(False)
+            MyB1.CopyTo(B)
+            Dim N As Integer = B.Nlayers
+            Dim NStages As Integer = MyST.Count - 1
+            Dim AmtWater As Double
+            Dim AmtWaterExc As Double
+
+            Dim Bx = New MOD_BoringClass.Boring(False)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.X, DS, Bx, MySoils, P3)
+            For Myi = 0 To MyST.Count - 1
+                ' Each stage restarts from the unzoned boring Bx before its zones are applied.
+                ' This keeps zone changes for one stage out of the next.
+                Bx.CopyTo(B)
+                Call MOD_SoilZone.SoilZone.AdjustBoringForZones(B, Myi, MyW.RES.X, MySoils, DS.SoilZones)
+                Call Setup_LeftSoilSpringsStandardOneStage(B, MyW, MySoils, Myi, DS)
+            Next
+
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.X, DS, Bx, MySoils, P3)
+            For Myi = 0 To MyST.Count - 1
+                Bx.CopyTo(B)
+                Call MOD_SoilZone.SoilZone.AdjustBoringForZones(B, Myi, MyW.RES.X, MySoils, DS.SoilZones)
+                Call Setup_RightSoilSpringsStandardOneStage(B, MyW, MySoils, Myi, DS)
+            Next
+
+
+            ' NStages is MyST.Count - 1, the same range as the property loops above.
+            For Myi = 0 To NStages
+                Dim Nsurf = MyST.Item(Myi).SurfaceL.GetUpperBound(0)
+                AmtWater = MyST.Item(Myi).Water.Z
+                AmtWaterExc = MyST.Item(Myi).Water.Zexc
+                ' A custom water surface overrides both Z and Zexc with the single surface
+                ' elevation at the wall X.
+                If MyST.Item(Myi).Water.UseCustomSurface() Then
+                    AmtWater = MyST.Item(Myi).Water.CustomSurface.Y_Surface(MyW.RES.X)
+                    AmtWaterExc = MyST.Item(Myi).Water.CustomSurface.Y_Surface(MyW.RES.X)
+
+                End If
+
+                ' The surface elevation at the wall X for this stage decides which springs are
+                ' active.
+                Dim ysurfaceL As Double = Y_surfaceGeneral(Myi, MyW.RES.X, DS)
+                For MyJ = 0 To MyW.Nd
+
+
+                    ' Activation flags are only written when CheckActivationsB is set. Otherwise
+                    ' they keep whatever an earlier pass stored for this stage.
+                    If CheckActivationsB Then
+                        If MyW.RES.EL(MyJ) < ysurfaceL Then
+                            MyW.SpLI(MyJ).IsActive(Myi) = True
+                            MyW.SpLJ(MyJ).IsActive(Myi) = True
+                        End If
+                        If MyW.RES.EL(MyJ) > ysurfaceL Then
+                            MyW.SpLI(MyJ).IsActive(Myi) = False
+                            MyW.SpLJ(MyJ).IsActive(Myi) = False
+                        End If
+                        If MyW.RES.EL(MyJ) = ysurfaceL Then
+                            MyW.SpLI(MyJ).IsActive(Myi) = False
+                            MyW.SpLJ(MyJ).IsActive(Myi) = True
+                        End If
+
+                        ' The right-side springs use the same ysurfaceL as the left. Their
+                        ' activation rule is identical: below the surface both are on, above it
+                        ' both are off.
+                        If MyW.RES.EL(MyJ) < ysurfaceL Then
+                            MyW.SpRI(MyJ).IsActive(Myi) = True
+                            MyW.SpRJ(MyJ).IsActive(Myi) = True
+                        End If
+                        If MyW.RES.EL(MyJ) > ysurfaceL Then
+                            MyW.SpRI(MyJ).IsActive(Myi) = False
+                            MyW.SpRJ(MyJ).IsActive(Myi) = False
+                        End If
+                        If MyW.RES.EL(MyJ) = ysurfaceL Then
+                            MyW.SpRI(MyJ).IsActive(Myi) = False
+                            MyW.SpRJ(MyJ).IsActive(Myi) = True
+                        End If
+                    End If
+
+                    ' Submerged flags are cleared before each test, so a flag from an earlier call
+                    ' never survives. The test is strict, so a node exactly at the water level
+                    ' counts as dry.
+                    MyW.SpLI(MyJ).IsSubmerged(Myi) = False
+                    MyW.SpLJ(MyJ).IsSubmerged(Myi) = False
+                    If MyW.RES.EL(MyJ) < AmtWater Then
+                        MyW.SpLI(MyJ).IsSubmerged(Myi) = True
+                        MyW.SpLJ(MyJ).IsSubmerged(Myi) = True
+                    End If
+                    MyW.SpRI(MyJ).IsSubmerged(Myi) = False
+                    MyW.SpRJ(MyJ).IsSubmerged(Myi) = False
+                    ' The right side is tested against Zexc, while the left side is tested against
+                    ' Z. The two sides only share one level when a custom surface is used.
+                    If MyW.RES.EL(MyJ) < AmtWaterExc Then
+                        MyW.SpRI(MyJ).IsSubmerged(Myi) = True
+                        MyW.SpRJ(MyJ).IsSubmerged(Myi) = True
+                    End If
+                Next
+            Next
+
+        End Sub
+
+        ''' <summary>
+        ''' Sets left-side soil properties for stage MyN from boring MyB. Layers are indexed from 1,
+        ''' and nodes run from 0 to MyW.Nd.
+        ''' </summary>
+        Public Shared Sub Setup_LeftSoilSpringsStandardOneStage(ByRef Myb As MOD_BoringClass.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+            Dim Myi As Integer
+            Dim MyLayers As Integer = MyB.Nlayers
+            Dim CLayer As Integer = 1
+            Dim ConvC As Double = 1000.0
+            Dim ConvKR As Double = 144.0
+
+            ' The defaults above are always replaced. ConvC is the inverse of the project factor,
+            ' and ConvKR is the squared length factor. For example, ConvLD = 12 gives ConvKR =
+            ' 144, and a project ConvC of 0.001 gives ConvC = 1000.
+            ConvC = 1.0 / DS.ProjectInfo.ConvC
+            ConvKR = DS.ProjectInfo.ConvLD ^ 2
+
+            ' One layer gives every node the same properties. More than one walks the layers by
+            ' elevation. Zero layers writes nothing for this stage.
+            Select Case MyLayers '# of layers at the current X Location
+                Case 1
+                    'Main Loop
+                    Try
+                        For Myi = 0 To MyW.Nd
+                            'Left side begin
+                            'Row I
+                            MyW.SpLI(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+                            MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+
+                            MyW.SpLI(Myi).LayerIndex(MyN) = 1
+                            MyW.SpLJ(Myi).LayerIndex(MyN) = 1
+                            MyW.SpLJ(Myi).Fr(MyN) = RAD(MySoils(MyB.MyLayers(CLayer).LayerIndx).FR)
+                            MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).c * ConvC
+
+                            ' Only SoilType 1 can start undrained, and it takes IsUndrained from
+                            ' the soil. Every other type is always stored as drained.
+                            If MySoils(MyB.MyLayers(CLayer).LayerIndx).SoilType <> 1 Then
+                                MyW.SpLI(Myi).InitialUndrained(MyN) = False
+                                MyW.SpLJ(Myi).InitialUndrained(MyN) = False
+
+                            Else
+                                MyW.SpLI(Myi).InitialUndrained(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).IsUndrained
+                                MyW.SpLJ(Myi).InitialUndrained(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).IsUndrained
+
+                            End If
+
+                            ' Unit weights are divided by ConvC, while cohesion and Su are
+                            ' multiplied by it.
+                            MyW.SpLI(Myi).gT(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).gt / ConvC
+                            MyW.SpLI(Myi).gD(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).gd / ConvC
+                            ' Divided by 100, so an entered e50 of 0.5 is stored as 0.005.
+                            MyW.SpLI(Myi).e50(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).e50 / 100.0
+                            ' k = kReese / ConvC * ConvKR. For example, kReese = 100 with ConvC =
+                            ' 1000 and ConvKR = 144 gives 14.4.
+                            MyW.SpLI(Myi).k(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).kReese / ConvC * ConvKR
+                            MyW.SpLI(Myi).OCR(0) = MyB.MyLayers(CLayer).OCR
+                            MyW.SpLI(Myi).Ko(MyN) = MyB.MyLayers(CLayer).Ko
+                            MyW.SpLI(Myi).Fr(MyN) = MyW.SpLJ(Myi).Fr(MyN)
+                            MyW.SpLI(Myi).c(MyN) = MyW.SpLJ(Myi).c(MyN)
+
+
+                            'Row J
+                            MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+                            MyW.SpLJ(Myi).gT(MyN) = MyW.SpLI(Myi).gT(MyN)
+                            MyW.SpLJ(Myi).gD(MyN) = MyW.SpLI(Myi).gD(MyN)
+                            MyW.SpLJ(Myi).e50(MyN) = MyW.SpLI(Myi).e50(MyN)
+                            MyW.SpLJ(Myi).k(MyN) = MyW.SpLI(Myi).k(MyN)
+                            MyW.SpLJ(Myi).OCR(0) = MyB.MyLayers(CLayer).OCR
+                            MyW.SpLJ(Myi).Ko = MyW.SpLI(Myi).Ko
+                            MyW.SpLJ(Myi).Fr(MyN) = MyW.SpLI(Myi).Fr(MyN)
+
+                            'Poisson's Ratio
+                            MyW.nPoissonI(Myi) = MySoils(MyB.MyLayers(CLayer).LayerIndx).v
+                            MyW.nPoissonJ(Myi) = MySoils(MyB.MyLayers(CLayer).LayerIndx).v
+
+
+                            MyW.SpLI(Myi).fDM7 = MySoils(MyB.MyLayers(CLayer).LayerIndx).f
+                            MyW.SpLJ(Myi).fDM7 = MySoils(MyB.MyLayers(CLayer).LayerIndx).f
+
+
+                            MyW.SpLI(Myi).Kx(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).Kz
+                            MyW.SpLJ(Myi).Kx(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).Kz
+
+                            ' For SoilType 1, an Undrained stage sets Fr to 0 and c to Su on every
+                            ' node. Auto does this only on nodes flagged InitialUndrained. Drained
+                            ' keeps the friction and cohesion values.
+                            If MySoils(MyB.MyLayers(CLayer).LayerIndx).SoilType = 1 Then
+
+
+                                Select Case DS.Stages(MyN).UndrainedAnalysis
+                                    Case enumUndrainedAnalysis.Drained
+                                        'Do Nothing for now
+                                    Case enumUndrainedAnalysis.Undrained
+                                        MyW.SpLI(Myi).Fr(MyN) = 0.0
+                                        MyW.SpLI(Myi).c(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).Su * ConvC
+
+                                    Case enumUndrainedAnalysis.Auto
+                                        If MyW.SpLI(Myi).InitialUndrained(MyN) Then
+                                            MyW.SpLI(Myi).Fr(MyN) = 0.0
+                                            MyW.SpLI(Myi).c(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).Su * ConvC
+                                        End If
+
+                                End Select
+
+                            End If
+
+                            If MySoils(MyB.MyLayers(CLayer).LayerIndx).SoilType = 1 Then
+
+
+                                Select Case DS.Stages(MyN).UndrainedAnalysis
+                                    Case enumUndrainedAnalysis.Drained
+                                        'Do Nothing for now
+                                    Case enumUndrainedAnalysis.Undrained
+                                        MyW.SpLJ(Myi).Fr(MyN) = 0.0
+                                        MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).Su * ConvC
+
+                                    Case enumUndrainedAnalysis.Auto
+                                        If MyW.SpLJ(Myi).InitialUndrained(MyN) Then
+                                            MyW.SpLJ(Myi).Fr(MyN) = 0.0
+                                            MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).Su * ConvC
+                                        End If
+
+                                End Select
+
+                            End If
+
+                        Next
+
+
+                    Catch ex As Exception
+                        MsgBox(ex.ToString, , Reports.lstr(5281))
+                    End Try
+
+
+                Case Is > 1
+                    CLayer = 1
+
+
+                    ' CLayer only moves forward, at most one layer per node, and is never reset
+                    ' inside the loop. Nodes must run from top to bottom, meaning EL falls as Myi
+                    ' rises.
+                    For Myi = 0 To MyW.Nd
+
+                        If CLayer + 1 <= MyLayers Then
+                            If MyW.RES.EL(Myi) < MyB.MyLayers(CLayer).EL And MyW.RES.EL(Myi) > MyB.MyLayers(CLayer + 1).EL Then
+                                CLayer = CLayer
+                            End If
+                            ' A node lying exactly on a layer boundary goes to the lower layer for
+                            ' row J (<=), while the I-row walk below keeps it in the upper layer
+                            ' (<). For example, with a boundary at EL 5 and a node at EL 5, SpLJ
+                            ' gets layer 2 and SpLI gets layer 1.
+                            If MyW.RES.EL(Myi) <= MyB.MyLayers(CLayer + 1).EL Then
+                                CLayer = CLayer + 1
+
+                            End If
+
+                        End If
+                        ' This keeps CLayer within 1..MyLayers, the 1-based range used to index
+                        ' MyLayers.
+                        CLayer = Math.Min(CLayer, MyLayers)
+                        ' In the multi-layer J walk, InitialUndrained is only written for SoilType
+                        ' 1. For other types it keeps its previous value.
+                        If MySoils(MyB.MyLayers(CLayer).LayerIndx).SoilType = 1 Then
+                            MyW.SpLJ(Myi).InitialUndrained(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).IsUndrained
+
+                        End If
+                        MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+                        MyW.SpLJ(Myi).LayerIndex(MyN) = CLayer
+                        MyW.SpLJ(Myi).Fr(MyN) = RAD(MySoils(MyB.MyLayers(CLayer).LayerIndx).FR)
+
+                        MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+
+                        'Soil Parameters and strengths
+
+                        MyW.SpLJ(Myi).gT(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).gt / ConvC
+                        MyW.SpLJ(Myi).gD(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).gd / ConvC
+                        MyW.SpLJ(Myi).e50(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).e50 / 100.0
+                        MyW.SpLJ(Myi).k(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).kReese / ConvC * ConvKR
+                        MyW.SpLJ(Myi).OCR(0) = MyB.MyLayers(CLayer).OCR
+                        MyW.SpLJ(Myi).Ko(MyN) = MyB.MyLayers(CLayer).Ko
+                        MyW.SpLJ(Myi).fDM7 = MySoils(MyB.MyLayers(CLayer).LayerIndx).f
+
+                        MyW.SpLJ(Myi).Kx(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).Kz
+
+                        MyW.nPoissonJ(Myi) = MySoils(MyB.MyLayers(CLayer).LayerIndx).v
+
+                    Next
+
+
+
+                    CLayer = 1
+
+                    For Myi = 0 To MyW.Nd
+                        If CLayer + 1 <= MyLayers Then
+                            If MyW.RES.EL(Myi) < MyB.MyLayers(CLayer).EL And MyW.RES.EL(Myi) >= MyB.MyLayers(CLayer + 1).EL Then
+                                CLayer = CLayer
+                            End If
+                            If MyW.RES.EL(Myi) < MyB.MyLayers(CLayer + 1).EL Then
+                                CLayer = CLayer + 1
+                            End If
+
+                        End If
+
+                        CLayer = Math.Min(CLayer, MyLayers)
+
+                        MyW.SpLI(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+                        MyW.SpLI(Myi).LayerIndex(MyN) = CLayer
+                        MyW.SpLI(Myi).Fr(MyN) = RAD(MySoils(MyB.MyLayers(CLayer).LayerIndx).FR)
+
+
+                        If MySoils(MyB.MyLayers(CLayer).LayerIndx).SoilType <> 1 Then
+                            MyW.SpLI(Myi).InitialUndrained(MyN) = False
+                        Else
+                            MyW.SpLI(Myi).InitialUndrained(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).IsUndrained
+                        End If
+
+                        MyW.SpLI(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+
+
+                        'Soil Parameters and strengths
+
+                        MyW.SpLI(Myi).gT(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).gt / ConvC
+                        MyW.SpLI(Myi).gD(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).gd / ConvC
+                        MyW.SpLI(Myi).e50(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).e50 / 100.0
+                        MyW.SpLI(Myi).k(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).kReese / ConvC * ConvKR
+                        MyW.SpLI(Myi).OCR(0) = MyB.MyLayers(CLayer).OCR
+                        MyW.SpLI(Myi).Ko(MyN) = MyB.MyLayers(CLayer).Ko
+                        MyW.SpLI(Myi).fDM7 = MySoils(MyB.MyLayers(CLayer).LayerIndx).f
+
+                        MyW.SpLI(Myi).Kx(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).Kz
+
+                    Next
+
+            End Select
+        End Sub
+
+
+        ''' <summary>
+        ''' Sets right-side soil properties for stage MyN. The layer walks and the boundary rules
+        ''' match the left side.
+        ''' </summary>
+        Public Shared Sub Setup_RightSoilSpringsStandardOneStage(ByRef MyB As MOD_BoringClass.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+            Dim Myi As Integer
+
+            Dim MyLayers As Integer = MyB.Nlayers
+            Dim CLayer As Integer = 1
+
+            Dim ConvC As Double = 1000.0
+            Dim ConvKR As Double = 144.0
+
+            ConvC = 1.0 / DS.ProjectInfo.ConvC
+            ConvKR = DS.ProjectInfo.ConvLD ^ 2
+
+
+            Select Case MyLayers  '# of layers at the current X Location
+
+                Case 1
+                    'Main Loop
+                    Try
+
+                        For Myi = 0 To MyW.Nd
+                            'Right Side first
+                            MyW.SpRI(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+                            MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+
+                            MyW.SpRI(Myi).LayerIndex(MyN) = 1
+                            MyW.SpRJ(Myi).LayerIndex(MyN) = 1
+
+
+                            'Row j
+                            If MySoils(MyB.MyLayers(CLayer).LayerIndx).SoilType <> 1 Then
+                                MyW.SpRI(Myi).InitialUndrained(MyN) = False
+                                MyW.SpRJ(Myi).InitialUndrained(MyN) = False
+                            Else
+                                MyW.SpRI(Myi).InitialUndrained(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).IsUndrained
+                                MyW.SpRJ(Myi).InitialUndrained(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).IsUndrained
+
+                            End If
+
+                            MyW.SpRI(Myi).gT(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).gt / ConvC
+                            MyW.SpRI(Myi).gD(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).gd / ConvC
+                            MyW.SpRI(Myi).e50(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).e50 / 100.0
+                            MyW.SpRI(Myi).k(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).kReese / ConvC * ConvKR
+                            MyW.SpRI(Myi).OCR(0) = MyB.MyLayers(CLayer).OCR
+                            MyW.SpRI(Myi).Ko(MyN) = MyB.MyLayers(CLayer).Ko
+
+
+                            'Row J
+                            MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+                            MyW.SpRJ(Myi).gT(MyN) = MyW.SpLI(Myi).gT(MyN)
+                            MyW.SpRJ(Myi).gD(MyN) = MyW.SpLI(Myi).gD(MyN)
+                            MyW.SpRJ(Myi).e50(MyN) = MyW.SpLI(Myi).e50(MyN)
+                            MyW.SpRJ(Myi).k(MyN) = MyW.SpLI(Myi).k(MyN)
+                            MyW.SpRJ(Myi).OCR(0) = MyB.MyLayers(CLayer).OCR
+                            MyW.SpRJ(Myi).Ko(MyN) = MyW.SpLI(Myi).Ko(MyN)
+
+
+                            MyW.SpRI(Myi).Kx(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).Kz
+                            MyW.SpRJ(Myi).Kx(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).Kz
+
+                            MyW.SpRI(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+                            'Poisson's Ratio
+                            MyW.nPoissonI(Myi) = MySoils(MyB.MyLayers(CLayer).LayerIndx).v
+                            MyW.nPoissonJ(Myi) = MySoils(MyB.MyLayers(CLayer).LayerIndx).v
+
+                            MyW.SpRI(Myi).fDM7 = MySoils(MyB.MyLayers(CLayer).LayerIndx).f
+                            MyW.SpRJ(Myi).fDM7 = MySoils(MyB.MyLayers(CLayer).LayerIndx).f
+
+                        Next
+
+
+                    Catch ex As Exception
+                        MsgBox(ex.ToString, , Reports.lstr(5281))
+                    End Try
+
+
+                Case Is > 1
+
+                    CLayer = 1
+
+                    For Myi = 0 To MyW.Nd
+                        If CLayer + 1 <= MyLayers Then
+                            ' Same boundary rule as the left side. A node on a boundary goes to
+                            ' the lower layer for row J.
+                            If MyW.RES.EL(Myi) < MyB.MyLayers(CLayer).EL And MyW.RES.EL(Myi) > MyB.MyLayers(CLayer + 1).EL Then
+                                CLayer = CLayer
+                            End If
+                            If MyW.RES.EL(Myi) <= MyB.MyLayers(CLayer + 1).EL Then
+                                CLayer = CLayer + 1
+
+                            End If
+
+                        End If
+                        CLayer = Math.Min(CLayer, MyLayers)
+
+                        If MySoils(MyB.MyLayers(CLayer).LayerIndx).SoilType = 1 Then
+                            MyW.SpRJ(Myi).InitialUndrained(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).IsUndrained
+
+                        End If
+                        MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+                        MyW.SpRJ(Myi).LayerIndex(MyN) = CLayer
+                        MyW.SpRJ(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+                        MyW.SpRJ(Myi).gT(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).gt / ConvC
+                        MyW.SpRJ(Myi).gD(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).gd / ConvC
+                        MyW.SpRJ(Myi).e50(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).e50 / 100.0
+                        MyW.SpRJ(Myi).k(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).kReese / ConvC * ConvKR
+                        MyW.SpRJ(Myi).OCR(0) = MyB.MyLayers(CLayer).OCR
+                        MyW.SpRJ(Myi).Ko(MyN) = MyB.MyLayers(CLayer).Ko
+                        MyW.SpRJ(Myi).fDM7 = MySoils(MyB.MyLayers(CLayer).LayerIndx).f
+
+                        MyW.SpRJ(Myi).Kx(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).Kz
+
+                        MyW.nPoissonJ(Myi) = MySoils(MyB.MyLayers(CLayer).LayerIndx).v
+
+
+                    Next
+
+
+                    CLayer = 1
+                    For Myi = 0 To MyW.Nd
+                        If CLayer + 1 <= MyLayers Then
+                            If MyW.RES.EL(Myi) < MyB.MyLayers(CLayer).EL And MyW.RES.EL(Myi) >= MyB.MyLayers(CLayer + 1).EL Then
+                                CLayer = CLayer
+                            End If
+                            If MyW.RES.EL(Myi) < MyB.MyLayers(CLayer + 1).EL Then
+                                CLayer = CLayer + 1
+
+                            End If
+
+                        End If
+
+                        CLayer = Math.Min(CLayer, MyLayers)
+
+                        MyW.SpRI(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+                        MyW.SpRI(Myi).LayerIndex(MyN) = CLayer
+
+                        If MySoils(MyB.MyLayers(CLayer).LayerIndx).SoilType <> 1 Then
+                            MyW.SpRI(Myi).InitialUndrained(MyN) = False
+                        Else
+
+                            MyW.SpRI(Myi).InitialUndrained(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).IsUndrained
+                        End If
+
+
+                        MyW.SpRI(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
+                        MyW.SpRI(Myi).gT(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).gt / ConvC
+                        MyW.SpRI(Myi).gD(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).gd / ConvC
+                        MyW.SpRI(Myi).e50(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).e50 / 100.0
+                        MyW.SpRI(Myi).k(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).kReese / ConvC * ConvKR
+                        MyW.SpRI(Myi).OCR(0) = MyB.MyLayers(CLayer).OCR
+                        MyW.SpRI(Myi).Ko(MyN) = MyB.MyLayers(CLayer).Ko
+                        MyW.SpRI(Myi).fDM7 = MySoils(MyB.MyLayers(CLayer).LayerIndx).f
+
+                        MyW.SpRI(Myi).Kx(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).Kz
+
+                        ' nPoissonI and nPoissonJ are shared by both sides. Whichever side runs
+                        ' last for a stage sets the stored value, and the right side runs after
+                        ' the left.
+                        MyW.nPoissonI(Myi) = MySoils(MyB.MyLayers(CLayer).LayerIndx).v
+
+                    Next
+
+            End Select
+        End Sub
+
+        ''' <summary>
+        ''' Chooses the strength setup for one stage. Custom-line mode also needs P3, and the
+        ''' standard mode does not use it.
+        ''' </summary>
+        Public Shared Sub SetUp_SoilSpringStrengthsOneStage(ByRef MyN As Integer, ByRef MyB As MOD_BoringClass.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As MOD_SoilCodes.General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of MODsoils.Soil), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+
+
+            If UseCustomLineMode = False Then
+                SetUp_SoilSpringStrengthsOneStage_BASE(MyN, MyB, MyW, MyST, MyGWT, MySoils, UserSoilCode1, DS, Windex, Winst, Soils)
+            Else
+                SetUp_SoilSpringStrengthsOneStage_CustomLine(MyN, MyB, MyW, MyST, MyGWT, MySoils, UserSoilCode1, DS, Windex, Winst, Soils, P3)
+
+            End If
+
+        End Sub
+
+
+    End Class
+
+End Module

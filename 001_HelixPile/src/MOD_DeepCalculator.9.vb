@@ -1,0 +1,481 @@
+Imports System.Math
+Imports DeepExCloud
+
+Partial Module MOD_DeepCalculator
+    Partial Public Class DeepCalculatorSimple
+        ''' <summary>
+        ''' Fills the soil properties of stage MyN for the four springs SpLI, SpLJ, SpRI and SpRJ at
+        ''' every node from 0 to MyW.Nd. The values come from the boring layer the node lies in. It
+        ''' then sets each spring's active and submerged flags. MyB.MyLayers is read from index 1 up
+        ''' to Nlayers.
+        ''' </summary>
+        Public Shared Sub SetUp_SoilSpringStrengthsOneStage_BASE(ByRef MyN As Integer,
+                                            ByRef MyB As MOD_BoringClass.Boring,
+                                            ByRef MyW As MOD_WallResults.WallResults,
+                                            ByRef MyST As MOD_StageClass.Stage,
+                                            ByRef MyGWT As MODwater.GroundWaterStageData,
+                                            ByRef MySoils As List(Of MODsoils.Soil),
+                                            ByRef UserSoilCode1 As MOD_SoilCodes.General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of MODsoils.Soil))
+
+            Dim n, nsoils, J As Integer
+            nsoils = MyB.Nlayers
+            J = 1
+            n = MyN
+
+            Dim Response1 As MsgBoxResult
+            Dim iD As Integer
+            Dim MyStr As String
+            Dim Scode As Double = 1
+            Dim SUcode As Double = 1
+            Dim FRcode As Double = 1
+            Dim Fr As Double
+            Dim c As Double
+            Dim cF As Double = 1000.0
+            Dim kF As Double = 144.0
+            Dim EuF As Double
+            ' The defaults above are always overwritten. Dividing by cF multiplies by ConvC. For
+            ' example, with ConvC = 0.001, cF = 1000 and a c of 2000 becomes 2.
+            cF = 1 / DS.ProjectInfo.ConvC
+            kF = (DS.ProjectInfo.ConvLD) ^ 2
+
+            Dim SurchargeY, WaterY, WaterYexc As Double
+            Dim inew As Integer
+            '=============================================================
+            Select Case nsoils
+                Case 1
+                    'go through wall segments once
+                    Try
+                        ' With only one layer, every node takes layer 1, and all four springs are
+                        ' set in a single pass. An exception shows a message and leaves the
+                        ' remaining nodes unset. The multi-layer branch has no such handler, so
+                        ' its errors reach the caller.
+                        For iD = 0 To MyW.Nd
+                            'get spring location index, soil type
+                            J = 1
+
+                            'soil code factors
+                            Scode = 1
+                            SUcode = 1
+                            FRcode = 1
+                            c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
+                            If MyST.SoilCode_Use = True And MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
+                                SUcode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                                Scode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
+                                ' Friction is reduced on its tangent, not on the angle itself. For
+                                ' example, phi = 30 deg with FRcode = 1.25 gives atan(0.577 /
+                                ' 1.25) = 24.8 deg, stored in radians.
+                                FRcode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                                'do not want to muliply undrained phi or undrained su!!
+                                Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
+                            ElseIf MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then
+                                'a batch, soil by soil code!
+                                SUcode = UserSoilCode1.S(0).F_Su
+                                ' This branch takes its factors from UserSoilCode1 and does not
+                                ' require SoilCode_Use.
+                                Scode = UserSoilCode1.S(0).F_C
+                                FRcode = UserSoilCode1.S(0).F_Fr
+                                Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
+                            Else
+                                ' With no code applied, all factors stay 1, so the later divisions
+                                ' by Scode leave c unchanged. Fr is in radians on every branch.
+                                Fr = MySoils(MyB.MyLayers(J).LayerIndx).FR * PI / 180
+                                c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
+                            End If
+
+                            If MySoils(MyB.MyLayers(J).LayerIndx).SoilType <> SoilTypes.Clay Then
+                                MyW.SpLI(iD).InitialUndrained(MyN) = False
+                                MyW.SpRI(iD).InitialUndrained(MyN) = False
+                                MyW.SpLJ(iD).InitialUndrained(MyN) = False
+                                MyW.SpRJ(iD).InitialUndrained(MyN) = False
+                            Else
+                                MyW.SpLI(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
+                                MyW.SpRI(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
+                                MyW.SpLJ(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
+                                MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
+                            End If
+
+                            If MySoils(MyB.MyLayers(J).LayerIndx).SoilType = SoilTypes.Clay Then
+                                MyW.SpLI(iD).SoilType(MyN) = SoilTypes.Clay
+                                MyW.SpLJ(iD).SoilType(MyN) = SoilTypes.Clay
+                                MyW.SpRI(iD).SoilType(MyN) = SoilTypes.Clay
+                                MyW.SpRJ(iD).SoilType(MyN) = SoilTypes.Clay
+
+                                ' Case 3 reduces the undrained angle FRu by SUcode, not by FRcode.
+                                ' Any other value leaves c and Fr as computed above.
+                                Select Case MyST.UndrainedAnalysis
+                                    Case 0 'drained
+                                        c = c / Scode
+                                    Case 1 'undrained
+                                        Fr = 0.0#
+                                        ' Su is factored and converted in one step. For example,
+                                        ' Su = 50000 with cF = 1000 and SUcode = 1.5 gives 33.3.
+                                        c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (cF * SUcode))
+                                    Case 2 'mixed
+                                        If MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained = True Then
+                                            c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (cF * SUcode))
+                                            Fr = 0.0#
+                                        End If
+                                    Case 3 '3=undrained assuming internal phi
+                                        Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FRu * PI / 180) / SUcode)
+                                        c = MySoils(MyB.MyLayers(J).LayerIndx).Su / (SUcode * cF)
+                                End Select
+                            Else
+                                ' Non-clay soil always keeps its factored friction angle and has c
+                                ' divided by Scode. For example, c = 10 with Scode = 1.25 is
+                                ' stored as 8.
+                                c = c / Scode
+                            End If
+
+                            inew = 0 'inew is the index for initial conditions. There's only one set for each element
+                            ' SpLI is filled from the soil. The other three springs then copy
+                            ' SpLI's density, e50, k and Ko, so SpLI must be written first.
+                            MyW.SpLI(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                            ' Fr and c are indexed by n, which still equals MyN at this point.
+                            MyW.SpLI(iD).Fr(n) = Fr
+                            MyW.SpLI(iD).c(n) = c
+
+                            MyW.SpLJ(iD).Fr(n) = Fr
+                            MyW.SpLJ(iD).c(n) = c
+                            MyW.SpRJ(iD).Fr(n) = Fr
+                            MyW.SpRJ(iD).c(n) = c
+                            MyW.SpRI(iD).Fr(n) = Fr
+                            MyW.SpRI(iD).c(n) = c
+                            'densities
+                            MyW.SpLI(iD).gT(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).gt() / cF
+                            MyW.SpLI(iD).gD(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).gd() / cF
+
+                            'other stuff
+                            MyW.SpLI(iD).e50(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).e50 / 100.0#
+                            ' With cF = 1000 and kF = 4, a kReese of 100 becomes 100 / 1000 * 4 =
+                            ' 0.4.
+                            MyW.SpLI(iD).k(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).kReese / cF * kF
+                            ' OCR always goes to slot 0, not to the stage slot MyN, so every stage
+                            ' call overwrites the same value.
+                            MyW.SpLI(iD).OCR(0) = MyB.MyLayers(J).OCR
+                            MyW.SpLI(iD).Ko(MyN) = MyB.MyLayers(J).Ko
+
+                            MyW.SpLJ(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                            MyW.SpLJ(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
+                            MyW.SpLJ(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
+                            MyW.SpLJ(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
+                            MyW.SpLJ(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
+                            MyW.SpLJ(iD).OCR(0) = MyB.MyLayers(J).OCR
+                            MyW.SpLJ(iD).Ko(MyN) = MyW.SpLI(iD).Ko(MyN)
+
+                            MyW.SpRJ(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                            MyW.SpRJ(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
+                            MyW.SpRJ(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
+                            MyW.SpRJ(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
+                            MyW.SpRJ(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
+                            MyW.SpRJ(iD).OCR(0) = MyB.MyLayers(J).OCR
+                            MyW.SpRJ(iD).Ko(MyN) = MyW.SpLI(iD).Ko(MyN)
+
+                            MyW.SpRI(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                            MyW.SpRI(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
+                            MyW.SpRI(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
+                            MyW.SpRI(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
+                            MyW.SpRI(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
+                            MyW.SpRI(iD).OCR(0) = MyB.MyLayers(J).OCR
+                            MyW.SpRI(iD).Ko(MyN) = MyW.SpLI(iD).Ko(MyN)
+
+                            MyW.nPoissonI(iD) = MySoils(MyB.MyLayers(J).LayerIndx).v
+                            MyW.nPoissonJ(iD) = MySoils(MyB.MyLayers(J).LayerIndx).v
+
+                            MyW.SpRI(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
+                            MyW.SpRJ(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
+                            MyW.SpLI(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
+                            MyW.SpLJ(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
+
+                            MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).Kx
+                            MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).Kx
+                        Next iD
+                    Catch ex As Exception
+                        Dim mystr1 As String
+                        mystr1 = ex.ToString
+                        MsgBox(mystr1, MsgBoxStyle.OkOnly, Reports.lstr(5281))
+                    End Try
+
+                Case Is > 1
+                    J = 1
+                    For iD = 0 To MyW.Nd
+                        'get spring location index, soil type
+                        If (J + 1) <= nsoils Then
+                            If MyW.RES.EL(iD) < MyB.MyLayers(J).EL And MyW.RES.EL(iD) > MyB.MyLayers(J + 1).EL Then
+                                J = J
+                            End If
+
+                            ' A node exactly at the top of the next layer already counts as in
+                            ' that layer for the J springs. J only moves down, by at most one
+                            ' layer per node. So RES.EL must fall as iD rises, and the layers must
+                            ' be listed from the top down.
+                            If MyW.RES.EL(iD) <= MyB.MyLayers(J + 1).EL Then
+                                J = J + 1
+                            End If
+                        End If
+                        J = Min(J, nsoils)
+
+                        'soil code factors
+                        Scode = 1
+                        SUcode = 1
+                        FRcode = 1
+                        c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
+                        If MyST.SoilCode_Use = True And MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
+                            SUcode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                            Scode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
+                            FRcode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+
+                            'do not want to muliply undrained phi or undrained su!!
+                            Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
+                        ElseIf MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then
+                            'a batch, soil by soil code!
+                            SUcode = UserSoilCode1.S(0).F_Su
+                            Scode = UserSoilCode1.S(0).F_C
+                            FRcode = UserSoilCode1.S(0).F_Fr
+                            Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
+                        Else
+                            Fr = MySoils(MyB.MyLayers(J).LayerIndx).FR * PI / 180
+                            c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
+                        End If
+
+                        If MySoils(MyB.MyLayers(J).LayerIndx).SoilType <> SoilTypes.Clay Then
+                            MyW.SpLJ(iD).InitialUndrained(MyN) = False
+                            MyW.SpRJ(iD).InitialUndrained(MyN) = False
+                        Else
+                            MyW.SpLJ(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
+                            MyW.SpRJ(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
+                        End If
+
+                        If MySoils(MyB.MyLayers(J).LayerIndx).SoilType = SoilTypes.Clay Then
+                            MyW.SpLJ(iD).SoilType(MyN) = SoilTypes.Clay
+                            MyW.SpRJ(iD).SoilType(MyN) = SoilTypes.Clay
+
+                            Select Case MyST.UndrainedAnalysis
+                                Case 0 'drained
+                                    c = c / Scode
+                                Case 1 'undrained
+                                    Fr = 0.0#
+                                    c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (SUcode * cF))
+                                Case 2 'mixed
+                                    If MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained = True Then
+                                        c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (SUcode * cF))
+                                        Fr = 0.0#
+                                    End If
+                                Case 3 '3=undrained assuming internal phi
+                                    Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FRu * PI / 180) / SUcode)
+                                    c = MySoils(MyB.MyLayers(J).LayerIndx).Su / (SUcode * cF)
+                            End Select
+                        Else
+                            c = c / Scode
+                        End If
+
+                        inew = 0 'inew is the index for initial conditions. There's only one set for each element
+
+                        MyW.SpLJ(iD).Fr(n) = Fr
+                        MyW.SpLJ(iD).c(n) = c
+                        MyW.SpRJ(iD).Fr(n) = Fr
+                        MyW.SpRJ(iD).c(n) = c
+
+                        MyW.SpLJ(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                        MyW.SpLJ(iD).gT(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).gt() / cF
+                        MyW.SpLJ(iD).gD(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).gd() / cF
+
+                        ' e50 is stored divided by 100, so 0.7 becomes 0.007.
+                        MyW.SpLJ(iD).e50(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).e50 / 100.0#
+                        MyW.SpLJ(iD).k(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).kReese / cF * kF
+
+                        MyW.SpLJ(iD).OCR(0) = MyB.MyLayers(J).OCR
+                        MyW.SpLJ(iD).Ko(MyN) = MyB.MyLayers(J).Ko
+
+                        MyW.SpLJ(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
+                        MyW.SpLJ(iD).Kx(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).Kx
+
+                        MyW.SpRJ(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                        MyW.SpRJ(iD).gT(MyN) = MyW.SpLJ(iD).gT(MyN)
+                        MyW.SpRJ(iD).gD(MyN) = MyW.SpLJ(iD).gD(MyN)
+                        MyW.SpRJ(iD).e50(MyN) = MyW.SpLJ(iD).e50(MyN)
+                        MyW.SpRJ(iD).k(MyN) = MyW.SpLJ(iD).k(MyN)
+                        MyW.SpRJ(iD).OCR(0) = MyB.MyLayers(J).OCR
+                        MyW.SpRJ(iD).Ko(MyN) = MyB.MyLayers(J).Ko
+
+                        MyW.nPoissonJ(iD) = MySoils(MyB.MyLayers(J).LayerIndx).v
+                        MyW.SpRJ(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
+                        MyW.SpRJ(iD).Kx(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).Kx
+                    Next iD
+                    '=======================
+                    J = 1
+                    'go through wall segments once
+                    For iD = 0 To MyW.Nd
+                        'get spring location index, soil type
+                        If (J + 1) <= nsoils Then
+                            If MyW.RES.EL(iD) < MyB.MyLayers(J).EL And MyW.RES.EL(iD) >= MyB.MyLayers(J + 1).EL Then
+                                J = J
+                            End If
+
+                            If MyW.RES.EL(iD) < MyB.MyLayers(J + 1).EL Then
+                                J = J + 1
+                            End If
+                        End If
+                        J = Min(J, nsoils)
+                        'soil code factors
+                        Scode = 1
+                        SUcode = 1
+                        FRcode = 1
+                        c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
+                        If MyST.SoilCode_Use = True And MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
+                            SUcode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                            Scode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
+                            FRcode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                            'do not want to muliply undrained phi or undrained su!!
+                            Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
+                        ElseIf MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then
+                            'a batch, soil by soil code!
+                            SUcode = UserSoilCode1.S(0).F_Su
+                            Scode = UserSoilCode1.S(0).F_C
+                            FRcode = UserSoilCode1.S(0).F_Fr
+                            Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
+                        Else
+                            Fr = MySoils(MyB.MyLayers(J).LayerIndx).FR * PI / 180
+                            c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
+                        End If
+
+                        If MySoils(MyB.MyLayers(J).LayerIndx).SoilType <> SoilTypes.Clay Then
+                            MyW.SpLI(iD).InitialUndrained(MyN) = False
+                            MyW.SpRI(iD).InitialUndrained(MyN) = False
+                        Else
+                            MyW.SpLI(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
+                            MyW.SpRI(iD).InitialUndrained(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained
+                        End If
+
+                        If MySoils(MyB.MyLayers(J).LayerIndx).SoilType = SoilTypes.Clay Then
+                            MyW.SpLI(iD).SoilType(MyN) = SoilTypes.Clay
+                            MyW.SpRI(iD).SoilType(MyN) = SoilTypes.Clay
+                            Select Case MyST.UndrainedAnalysis
+                                Case 0 'drained
+                                    c = c / Scode
+                                Case 1 'undrained
+                                    Fr = 0.0#
+                                    c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (cF * SUcode))
+                                Case 2 'mixed
+                                    If MySoils(MyB.MyLayers(J).LayerIndx).IsUndrained = True Then
+                                        c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (cF * SUcode))
+                                        Fr = 0.0#
+                                    End If
+                                Case 3 'undrained with internal phi
+                                    c = (MySoils(MyB.MyLayers(J).LayerIndx).Su / (SUcode * cF))
+                                    Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FRu * PI / 180) / SUcode)
+                            End Select
+                        Else
+                            c = c / Scode
+                        End If
+
+                        inew = 0 'inew is the index for initial conditions. There's only one set for each element
+
+                        MyW.SpLI(iD).Fr(n) = Fr
+                        MyW.SpLI(iD).c(n) = c
+                        MyW.SpRI(iD).Fr(n) = Fr
+                        MyW.SpRI(iD).c(n) = c
+
+                        MyW.SpLI(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                        MyW.SpLI(iD).gT(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).gt() / cF
+                        MyW.SpLI(iD).gD(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).gd() / cF
+
+                        MyW.SpLI(iD).e50(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).e50 / 100.0#
+                        MyW.SpLI(iD).k(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).kReese / cF * kF
+
+                        MyW.SpLI(iD).OCR(0) = MyB.MyLayers(J).OCR
+                        MyW.SpLI(iD).Ko(MyN) = MyB.MyLayers(J).Ko
+
+                        MyW.SpLI(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
+                        MyW.SpLI(iD).Kx(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).Kx
+
+                        MyW.SpRI(iD).SoilIndex(MyN) = MyB.MyLayers(J).LayerIndx
+                        MyW.SpRI(iD).gT(MyN) = MyW.SpLI(iD).gT(MyN)
+                        MyW.SpRI(iD).gD(MyN) = MyW.SpLI(iD).gD(MyN)
+                        MyW.SpRI(iD).e50(MyN) = MyW.SpLI(iD).e50(MyN)
+                        MyW.SpRI(iD).k(MyN) = MyW.SpLI(iD).k(MyN)
+                        MyW.SpRI(iD).OCR(0) = MyB.MyLayers(J).OCR
+                        MyW.SpRI(iD).Ko(MyN) = MyB.MyLayers(J).Ko
+                        MyW.nPoissonI(iD) = MySoils(MyB.MyLayers(J).LayerIndx).v
+
+                        MyW.SpRI(iD).fDM7 = MySoils(MyB.MyLayers(J).LayerIndx).f
+                        MyW.SpRI(iD).Kx(MyN) = MySoils(MyB.MyLayers(J).LayerIndx).Kx
+                    Next iD
+
+            End Select
+
+
+            Try
+                ' Up to here n equals the stage index MyN. From this line on, the active and
+                ' submerged flags are written at the last Soil_Changes index instead. If reading
+                ' Soil_Changes throws, n stays MyN. An empty list gives n = -1.
+                n = DS.Soil_Changes.Count - 1
+            Catch ex As Exception
+
+            End Try
+
+            Dim ise As Integer = MyST.SurfaceL.GetUpperBound(0)
+            WaterY = MyST.Water.Z
+            WaterYexc = MyST.Water.Zexc
+            ' A custom water surface replaces both levels with the same elevation at the wall's x.
+            ' Both sides then become submerged below one level.
+            If MyST.Water.UseCustomSurface Then
+                WaterY = MyST.Water.CustomSurface.Y_Surface(MyW.RES.x)
+                WaterYexc = MyST.Water.CustomSurface.Y_Surface(MyW.RES.x)
+            End If
+            ' Both sides test against this same surface elevation, taken at the wall's x.
+            SurchargeY = Y_Surface(MyW.RES.x, MyST)
+            For iD = 0 To MyW.Nd
+                If MyW.RES.EL(iD) < SurchargeY Then
+                    MyW.SpLI(iD).IsActive(n) = True
+                    MyW.SpLJ(iD).IsActive(n) = True
+                End If
+
+                If MyW.RES.EL(iD) > SurchargeY Then
+                    MyW.SpLI(iD).IsActive(n) = False
+                    MyW.SpLJ(iD).IsActive(n) = False
+                End If
+
+                If MyW.RES.EL(iD) = SurchargeY Then
+                    MyW.SpLI(iD).IsActive(n) = False
+                    MyW.SpLJ(iD).IsActive(n) = True
+                End If
+                '-
+                If MyW.RES.EL(iD) < SurchargeY Then
+                    MyW.SpRI(iD).IsActive(n) = True
+                    MyW.SpRJ(iD).IsActive(n) = True
+                End If
+
+                If MyW.RES.EL(iD) > SurchargeY Then
+                    MyW.SpRI(iD).IsActive(n) = False
+                    MyW.SpRJ(iD).IsActive(n) = False
+                End If
+
+                If MyW.RES.EL(iD) = SurchargeY Then
+                    MyW.SpRI(iD).IsActive(n) = False
+                    MyW.SpRJ(iD).IsActive(n) = True
+                End If
+                '=======================
+                MyW.SpLI(iD).IsSubmerged(n) = False
+                MyW.SpLJ(iD).IsSubmerged(n) = False
+
+                If MyW.RES.EL(iD) < WaterY Then
+                    MyW.SpLI(iD).IsSubmerged(n) = True
+                    MyW.SpLJ(iD).IsSubmerged(n) = True
+                End If
+                '-
+                MyW.SpRI(iD).IsSubmerged(n) = False
+                MyW.SpRJ(iD).IsSubmerged(n) = False
+
+                If MyW.RES.EL(iD) < WaterYexc Then
+                    MyW.SpRI(iD).IsSubmerged(n) = True
+                    MyW.SpRJ(iD).IsSubmerged(n) = True
+                End If
+
+            Next
+
+        End Sub
+
+
+    End Class
+
+End Module

@@ -1,0 +1,473 @@
+Imports System.Math
+Imports System.Xml
+
+Partial Module MOD_DesignSection
+
+    ''' <summary>
+    ''' Element order matters on load because children are handled in document order. DesignSections
+    ''' is written before the SPT, CPT, DCP and load test records, and those records are read back
+    ''' through DesignSections(0).
+    ''' </summary>
+    Sub WriteProjectToXML(ByRef x As Xml.XmlWriter)
+
+        x.WriteStartElement("HelixProject")
+        ' The assembly version is stored on the root element. GetFromXML turns it into a number
+        ' and passes it to CheckASloadCombOldVersion.
+        x.WriteAttributeString("Version", My.Application.Info.Version.ToString)
+
+        'write the general info
+        ProjectInfoToXML(x, Project3D.GeneralInfo, "General", "GeneralInfo")
+        Boring.WriteBoringsToXML(x, Project3D.Borings, "ALL")
+        WriteHelicalsectionsToXML(x, HelicalAnchors, "HelicalSections")
+        WritenNonHelicalsectionsToXML(x, NonHelicalSections, "NonHelicalSections")
+        WriteSoilsToXML(x, Project3D.Soils, "SoilProperties")
+        WriteTimeHistoriesToXML(x, "TimeHistories")
+        writeDeckSectionsToXml(x, DeckSections.sections, "DeckSections")
+
+        'write concrete materials
+        MaterialsToXML(x, Concrete, "ConcreteMaterials")
+        MaterialsToXML(x, RebarSteel, "RebarMaterials")
+        MaterialsToXML(x, Steel, "SteelMaterials")
+        MaterialsToXML(x, Timber, "TimberMaterials")
+
+        GFRP_Material.WriteMaterialsToXML(x, GFRP_Materials)
+
+        WriteAllDesignSectionsToXML(x, DesignSections, "DesignSections")
+
+        ' Field test records are written through the first design section only, so DesignSections
+        ' must hold at least one entry.
+        DesignSections(0).WriteAllSPTrecordsToXML(x)
+        DesignSections(0).WriteAllCPTrecordsToXML(x)
+
+        DesignSections(0).WriteAllDCPrecordsToXML(x)
+        SPT_Analysis_Settings.WriteToXML(x, "All")
+        Dim ps As New PileSettlementAcceptance
+        ps.WritePileSettlementAcceptanceToXML(x, PileSettlementCriteria, "PileSettlementCriteria")
+
+        ' The report template is written only when one exists, so a file may lack a ReportTemplate
+        ' element.
+        If FRM_Reports.defaultTemplate IsNot Nothing Then
+
+            Call FRM_Reports.defaultTemplate.writeXML(x)
+
+        End If
+
+        'write design sections --> borings--> LOAD Test Records 
+        Call DesignSections(0).WriteAllLoadTestrecordsToXML(x)
+        Call DesignSections(0).WriteAllLateralLoadTestrecordsToXML(x)
+        Dim tfp As New TorqueFactorProfile
+        Call tfp.WriteInstallationFactorsToXML(x, TorqueInstallationProfiles, "TorqueInstallationFactors")
+        Call PlateInstallationDisturb.WriteToXML(x, "PlateInstallationDisturbance")
+        Call PileAnalysisProfile.WriteProfilesToXML(x, "All", PileAnalysisProfiles)
+
+        'added to be consistant with the 1D pile program
+        Call Project3D.WriteToXML(x, "P3", "Project3D")
+        x.WriteEndElement()
+
+    End Sub
+
+    ''' <summary>
+    ''' WorkingDir is handed to ReturnXmlNodeList as the XML source. Unknown child elements are
+    ''' skipped without error.
+    ''' </summary>
+    Sub GetFromXML(ByRef WorkingDir As String)
+
+        IsCalculated = False
+
+        Dim V As Xml.XmlNodeList
+        Dim xe As Xml.XmlNode
+        Dim xL As XmlNode
+        Dim VER As String = ""
+        ' If the file has no Version attribute, versionNumber stays 0 when it reaches
+        ' CheckASloadCombOldVersion.
+        V = ReturnXmlNodeList(WorkingDir, "/HelixProject", "Version", VER)
+        Dim versionNumber As Double
+        If VER <> "" Then
+            versionNumber = GetApplicationVersionToDouble(VER)
+        End If
+
+        ' These defaults are set before the loop, so any element missing from the file keeps its
+        ' default and any element present overwrites it.
+        Project3D.SPT_Records.Clear()
+        LoadTestRecords = Nothing
+        GFRP_Materials.Clear()
+        Dim tfs As TorqueFactorProfile
+        SPT_Analysis_Settings = New SPT_Bearing_Analysis(GeneralInfo)
+        PlateInstallationDisturb = New PlateDisturbanceFactors
+        Dim pilesettlementcrit As New PileSettlementAcceptance
+        Call pilesettlementcrit.SetDefaultCriteria(PileSettlementCriteria, Project3D.GeneralInfo.UnitSystem)
+        tfs = New TorqueFactorProfile
+        tfs.SetDefault(TorqueInstallationProfiles, Project3D.GeneralInfo)
+
+        For Each xe In V
+
+            For i = 0 To xe.ChildNodes.Count - 1
+
+                Select Case xe.ChildNodes(i).LocalName
+
+                    Case "GeneralInfo"
+
+                        xL = xe.ChildNodes(i).ChildNodes(0)
+                        ProjectInfoFromXML(xL, Project3D.GeneralInfo)
+
+                    ' Both element names are read as borings.
+                    Case "BoringData", "Borings"
+
+                        xL = xe.ChildNodes(i)
+                        Call Boring.ReadBoringsFromXML(xL, Project3D.Borings)
+
+                    Case "HelicalSections"
+
+                        xL = xe.ChildNodes(i)
+                        ReadHelicalSectionsFromXML(xL, HelicalAnchors)
+
+                    Case "NonHelicalSections"
+
+                        xL = xe.ChildNodes(i)
+                        ReadNonHelicalSectionsFromXML(xL, NonHelicalSections)
+
+                    Case "SoilProperties"
+
+                        xL = xe.ChildNodes(i)
+                        ReadSoilsFromXML(xL, Project3D.Soils)
+
+                    Case "TimeHistories"
+
+                        xL = xe.ChildNodes(i)
+                        ReadTimeHistoriesFromXML(xL)
+
+                    Case "DeckSections"
+
+                        xL = xe.ChildNodes(i)
+                        ReadDeckSectionsFromXML(xL, DeckSections.sections)
+                    Case "ConcreteMaterials"
+
+                        xL = xe.ChildNodes(i)
+                        MaterialsFromXML(xL, Concrete)
+
+                    Case "RebarMaterials"
+
+                        xL = xe.ChildNodes(i)
+                        MaterialsFromXML(xL, RebarSteel)
+                        'a bug created the SP= 0, SO now I can see that it checks
+                        If RebarSteel Is Nothing = False Then
+                            For cnt = 0 To RebarSteel.GetUpperBound(0)
+                                ' Only an exact zero eru is replaced, and this happens on every
+                                ' load.
+                                If RebarSteel(cnt).eru = 0 Then RebarSteel(cnt).eru = 0.0675
+                            Next
+                        End If
+                    Case "SteelMaterials"
+
+                        xL = xe.ChildNodes(i)
+                        MaterialsFromXML(xL, Steel)
+
+                        ' The jump skips the loop when no steel is loaded, because GetUpperBound
+                        ' cannot be called on Nothing.
+                        If Steel Is Nothing Then GoTo line22
+                        For cnt = 0 To Steel.GetUpperBound(0)
+
+                            'a bug created the SP= 0, SO now I can see that it checks
+                            If Steel(cnt).eru = 0 Then Steel(cnt).eru = 0.0675
+
+                        Next
+line22:
+                    Case "TimberMaterials"
+
+                        xL = xe.ChildNodes(i)
+                        MaterialsFromXML(xL, Timber)
+
+
+                    Case "GFRP_Materials"
+
+                        ' The GFRP reader gets every child of the root, not just this element.
+                        GFRP_Material.ReadMaterialsFromXML(xe.ChildNodes, GFRP_Materials)
+
+                    Case "DesignSections"
+
+                        xL = xe.ChildNodes(i)
+                        ReadAllDesignSectionsFromXML(xL, Project3D.DesignSections)
+
+                    ' ReportOptions is recognised but nothing is read from it.
+                    Case "ReportOptions"
+
+                    Case "SPTrecords"
+
+                        xL = xe.ChildNodes(i)
+                        DesignSections(0).ReadAllSPTrecords(xL)
+
+                    Case "CPTrecords"
+
+                        xL = xe.ChildNodes(i)
+                        DesignSections(0).ReadAllCPTrecords(xL)
+
+                    Case "DCP_Records"
+
+                        xL = xe.ChildNodes(i)
+                        DesignSections(0).ReadAllDCPrecords(xL)
+
+                    Case "SPT_Bearing_Analysis"
+
+                        xL = xe.ChildNodes(i)
+                        SPT_Analysis_Settings.ReadFromXML(xL)
+
+                    Case "PileSettlementCriteria"
+
+                        xL = xe.ChildNodes(i)
+                        Dim ps As New PileSettlementAcceptance
+                        ps.ReadPileSettlementAcceptanceFromXML(xL, PileSettlementCriteria)
+
+                    Case "ReportTemplate"
+
+                        ' A new template replaces any earlier one, and the flag records that it
+                        ' came from the file.
+                        FRM_Reports.defaultTemplate = New ReportTemplate
+                        xL = xe.ChildNodes(i)
+                        Call FRM_Reports.defaultTemplate.readXML(xL)
+                        FRM_Reports.defaultTemplateInitialized = True
+
+
+                    Case "LoadTestRecords"
+
+                        xL = xe.ChildNodes(i)
+                        DesignSections(0).ReadAllLoadTestRecords(xL)
+
+                    Case "LateralLoadTestRecords"
+
+                        xL = xe.ChildNodes(i)
+                        DesignSections(0).ReadAllLateralLoadTestRecords(xL)
+
+                    Case "TorqueInstallationFactors"
+
+                        xL = xe.ChildNodes(i)
+                        tfs.ReadInstallationFactorsFromXML(xL, TorqueInstallationProfiles)
+
+                    Case "DisturbanceFactors"
+
+                        PlateInstallationDisturb = New PlateDisturbanceFactors
+                        xL = xe.ChildNodes(i)
+                        Call PlateInstallationDisturb.ReadFromXML(xL)
+
+                    Case "PileAnalysisProfiles"
+
+                        xL = xe.ChildNodes(i)
+                        Call PileAnalysisProfile.ReadProfilesFromXML(xL, PileAnalysisProfiles)
+
+                    Case "Project3D"
+
+                        Call Project3D.ReadToXML(xe.ChildNodes(i).ChildNodes)
+
+
+                End Select
+
+            Next
+
+        Next
+
+
+        ' From here on, defaults fill whatever the file left empty or Nothing.
+        Call SetUpAllDefaultRebars(Rebars, Project3D.GeneralInfo)
+        Call ResetDefaultMaterialsIfRequired(GeneralInfo.UnitSystem)
+
+        If GFRP_Materials Is Nothing Then
+            GFRP_Material.SetStandardMaterials(GFRP_Materials, Project3D.GeneralInfo.UnitSystem)
+        ElseIf GFRP_Materials.Count = 0 Then
+            GFRP_Material.SetStandardMaterials(GFRP_Materials, Project3D.GeneralInfo.UnitSystem)
+        End If
+
+        ' This guarantees at least one non-helical section after loading.
+        If NonHelicalSections.Count = 0 Then NonHelicalSections.Add(New ConcreteCirSec("Concrete Circular 01"))
+        If PileAnalysisProfiles.Count = 0 Then
+            'load default values
+            Dim pr As New PileAnalysisProfile(GeneralInfo)
+            Call pr.SetDefaultProfiles(PileAnalysisProfiles, Project3D.GeneralInfo)
+        End If
+
+        For Each ps In DesignSections
+            For Each PS_Support In ps.Supports
+                If PS_Support.IsHelical = True Then
+                    ' This runs once for each helical support, so a section with two helical
+                    ' supports is updated twice.
+                    ps.UpdateAllPlatePositions(True)
+                End If
+            Next
+        Next
+
+
+        '//added may 18, 2023
+        Call CheckASloadCombOldVersion(versionNumber)
+
+    End Sub
+
+    Public Sub writeDeckSectionsToXml(ByRef X As XmlWriter, ByRef decksections As List(Of DeckSection), ByRef GENNAME As String)
+        Dim N As Integer
+
+        X.WriteStartElement(GENNAME)
+        X.WriteAttributeString("ID", GENNAME)
+
+        ' A Nothing list is written as Number -1 with no section elements.
+        N = -1
+        If decksections IsNot Nothing Then
+
+
+
+            N = decksections.Count
+            X.WriteElementString("Number", N)
+            For i As Integer = 0 To N - 1
+
+                decksections(i).WriteToXML(X, i)
+            Next
+
+        Else
+            X.WriteElementString("Number", N)
+        End If
+        X.WriteEndElement()
+
+    End Sub
+
+    Public Sub ReadDeckSectionsFromXML(ByRef xL As XmlNode, ByRef H As List(Of DeckSection))
+        Dim yL As XmlNode
+        Dim Nsec As Integer
+        Dim type As String
+        ' The list is emptied first, so loaded sections replace the current ones instead of adding
+        ' to them.
+        H.Clear()
+
+        ' Sections are built one per DeckSection element in file order. Number does not size the
+        ' list.
+        For Each yL In xL.ChildNodes
+
+            Select Case yL.LocalName
+                Case "Number"
+
+                    Nsec = CInt(yL.InnerText)
+
+                Case "DeckSection"
+
+
+                    ' The type is scanned before any object is built, because it decides which
+                    ' class to construct.
+                    For Each Ygl As XmlNode In yL.ChildNodes
+                        Select Case Ygl.LocalName
+                            Case "type"
+                                type = Ygl.InnerText
+                        End Select
+                    Next
+                    If type = "boxSection" Then H.Add(New boxgirderSection("new"))
+                    ' ReadFromXML fills the last entry in the list.
+                    H(H.Count - 1).ReadFromXML(yL)
+
+            End Select
+
+        Next
+    End Sub
+
+    Public Sub WritenNonHelicalsectionsToXML(ByRef X As XmlWriter, ByRef nonhelicalsections As List(Of Object), ByRef GENNAME As String)
+        Dim N As Integer
+
+        X.WriteStartElement(GENNAME)
+        X.WriteAttributeString("ID", GENNAME)
+
+        N = -1
+        If nonhelicalsections IsNot Nothing Then
+
+            N = nonhelicalsections.Count
+            X.WriteElementString("Number", N)
+            For i As Integer = 0 To N - 1
+
+                nonhelicalsections(i).WriteToXML(X, i)
+            Next
+
+
+        Else
+            X.WriteElementString("Number", N)
+        End If
+        X.WriteEndElement()
+
+    End Sub
+
+    ''' <summary>
+    ''' The list is emptied first. Each NonHelicalSection element picks its class from SectionType
+    ''' and then reads its own data.
+    ''' </summary>
+    Public Sub ReadNonHelicalSectionsFromXML(ByRef xL As XmlNode, ByRef H As List(Of Object))
+        Dim Yn As XmlNode
+        Dim Nsec As Integer
+        ' Sectype is declared outside the loop, so an element with no SectionType reuses the
+        ' previous element's value.
+        Dim Sectype As Integer
+        H.Clear()
+
+        For Each Yn In xL.ChildNodes
+
+            Select Case Yn.LocalName
+                Case "Number"
+
+                    Nsec = CInt(Yn.InnerText)
+
+                Case "NonHelicalSection"
+
+                    Dim Ygl As XmlNode
+                    Dim S As String
+                    For Each Ygl In Yn.ChildNodes
+                        S = Ygl.LocalName
+                        Select Case S
+                            Case "SectionType"
+
+                                Sectype = CInt(Ygl.InnerText)
+
+                        End Select
+                    Next
+
+                    If Sectype = SectionType.CircularConcreteSection Then
+                        H.Add(New ConcreteCirSec("new"))
+                    ElseIf Sectype = SectionType.SquareOctagonalConcreteSection Then
+                        H.Add(New ConcreteOctaSec("new"))
+                    ElseIf Sectype = SectionType.RectangularConcreteSection Then
+                        H.Add(New ConcreteRecSec("new"))
+                    ElseIf Sectype = SectionType.HollowConcreteSection Then
+                        H.Add(New ConcreteCirHoSec("new"))
+                    ElseIf Sectype = SectionType.SteelVariableSection Then
+                        H.Add(New SteelVarSec("new"))
+                    ElseIf Sectype = SectionType.TimberSectionCircular Then
+                        H.Add(New TimberCirSec("new"))
+
+                    End If
+                    H(H.Count - 1).ReadFromXML(Yn)
+
+            End Select
+
+        Next
+
+    End Sub
+
+    Public Sub WriteHelicalsectionsToXML(ByRef X As Xml.XmlWriter, H() As Helical_Anchor, ByRef GENNAME As String)
+        Dim N As Integer
+
+        X.WriteStartElement(GENNAME)
+        X.WriteAttributeString("ID", GENNAME)
+
+
+        N = -1
+        If H IsNot Nothing Then
+
+            ' For helical sections, Number holds the upper bound, not the count. An array of 3
+            ' writes 2, while deck and non-helical lists write their Count.
+            N = H.GetUpperBound(0)
+
+            X.WriteElementString("Number", N)
+            For i As Integer = 0 To N
+
+                H(i).WriteToXML(X, i)
+            Next
+
+        Else
+            X.WriteElementString("Number", N)
+        End If
+
+        X.WriteEndElement()
+
+
+    End Sub
+
+End Module

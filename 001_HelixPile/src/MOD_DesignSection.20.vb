@@ -1,0 +1,540 @@
+Imports RenveVo
+
+Imports HelixPile.MOD_3D_Project
+
+Module MOD_DesignSection
+
+    Partial Public Class DesignSection
+
+        'Consequence factors
+
+
+        Public Sub Return_TempUserCode(ByRef i As Integer, ByRef SoilCodeIndex1 As Integer, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode)
+
+            tempUserCode.ResetCases(0)
+            ' Slot 0 starts as case 0 of the first soil code. This stays in place when the stage
+            ' neither uses a soil code nor selects this user code in multiple-code mode.
+            tempUserCode.S(0) = SoilCodes(0).S(0).Clone()
+            'check if using a soil code 
+            If Me.Stages(i).SoilCode_Use = True And Me.Stages(i).UseMultipleCodes = False Then
+                tempUserCode.Name = SoilCodes(Stages(i).SoilCode_Index).Name
+                tempUserCode.HasAASHTOdefs = SoilCodes(Stages(i).SoilCode_Index).HasAASHTOdefs
+
+                ' The case chosen by SoilCode_Case goes into slot 0, so later steps read only
+                ' S(0).
+                tempUserCode.S(0) = SoilCodes(Me.Stages(i).SoilCode_Index).S(Me.Stages(i).SoilCode_Case)
+                tempUserCode.HasGeneralCodeMode = SoilCodes(Me.Stages(i).SoilCode_Index).HasGeneralCodeMode
+                tempUserCode.GeneralCodeMode = SoilCodes(Me.Stages(i).SoilCode_Index).GeneralCodeMode
+                ' Exceptions are swallowed, so PileR may be left partly filled or empty while the
+                ' remaining steps still run.
+                Try
+                    tempUserCode.PileR.Clear()
+                    For Each S In SoilCodes(Me.Stages(i).SoilCode_Index).PileR
+                        tempUserCode.PileR.Add(S.Clone())
+                    Next
+                Catch ex As Exception
+
+                End Try
+
+
+                Try
+                    tempUserCode.PileR_AASHTO.Clear()
+                    For j = 0 To SoilCodes(Me.Stages(i).SoilCode_Index).PileR_AASHTO.Count - 1
+                        tempUserCode.PileR_AASHTO.Add(New MOD_SoilCodes.Pile_ResistaceFactorsAASHTO)
+                        SoilCodes(Stages(i).SoilCode_Index).PileR_AASHTO(j).CopyTo(tempUserCode.PileR_AASHTO(j))
+                    Next
+                Catch ex As Exception
+
+                End Try
+                tempUserCode.ConsequenceFactors = MOD_SoilCodes.ConsequenceFactor.CloneList(SoilCodes(Stages(i).SoilCode_Index).ConsequenceFactors)
+                'check if we are using multiple codes
+            ElseIf Me.Stages(i).UseMultipleCodes = True And Stages(i).Mult_Codes(SoilCodeIndex1) = True Then
+                tempUserCode.S(0) = UserSoilCodes(SoilCodeIndex1).S(0).Clone
+                tempUserCode.HasAASHTOdefs = UserSoilCodes(SoilCodeIndex1).HasAASHTOdefs
+                tempUserCode.HasGeneralCodeMode = UserSoilCodes(SoilCodeIndex1).HasGeneralCodeMode
+                tempUserCode.GeneralCodeMode = UserSoilCodes(SoilCodeIndex1).GeneralCodeMode
+                Try
+                    ' F_LPfavor is forced to 1 only for user codes in multiple-code mode.
+                    tempUserCode.S(0).F_LPfavor = 1
+                    Dim imax1 As Integer = UserSoilCodes(SoilCodeIndex1).PileR.Count - 1
+                    tempUserCode.Name = UserSoilCodes(SoilCodeIndex1).Name
+                    tempUserCode.PileR.Clear()
+                    For k = 0 To imax1
+                        tempUserCode.PileR.Add(UserSoilCodes(SoilCodeIndex1).PileR(k).Clone)
+                    Next
+                Catch ex As Exception
+                End Try
+
+                Try
+                    Dim imax0 As Integer = UserSoilCodes(SoilCodeIndex1).PileR_AASHTO.Count - 1
+                    tempUserCode.PileR_AASHTO.Clear()
+                    For k = 0 To imax0
+                        tempUserCode.PileR_AASHTO.Add(New MOD_SoilCodes.Pile_ResistaceFactorsAASHTO)
+                        UserSoilCodes(SoilCodeIndex1).PileR_AASHTO(k).CopyTo(tempUserCode.PileR_AASHTO(k))
+                    Next
+                Catch ex As Exception
+                End Try
+                tempUserCode.ConsequenceFactors = MOD_SoilCodes.ConsequenceFactor.CloneList(UserSoilCodes(SoilCodeIndex1).ConsequenceFactors)
+            End If
+            If Me.ConsequenceIndex >= 0 Then
+                If tempUserCode.ConsequenceFactors Is Nothing = False Then
+                    If Me.ConsequenceIndex <= tempUserCode.ConsequenceFactors.Count - 1 Then
+                        Dim c As Double
+                        c = tempUserCode.ConsequenceFactors(Me.ConsequenceIndex).PhiFactor
+                        ' S(0) and the AASHTO factors are adjusted by c, while PileR is multiplied
+                        ' by 1 / c. A PhiFactor of zero makes 1 / c infinite. An index outside the
+                        ' list, or no list, leaves all factors unadjusted.
+                        MOD_SoilCodes.SoilCodeCaseAdjustPHIresistances(tempUserCode.S(0), c)
+                        MOD_SoilCodes.PileResistanceFactors.MultiplyListByFactors(tempUserCode.PileR, 1 / c)
+                        MOD_SoilCodes.Pile_ResistaceFactorsAASHTO.AdjustListFactors(tempUserCode.PileR_AASHTO, c)
+                    End If
+                End If
+
+            End If
+        End Sub
+
+        Public Function Return_CurrentUserSoilCode() As Integer
+            Dim tempCodeIndex As Integer = 0
+            Try
+                If Me.Stages(0).UseMultipleCodes Then
+                    ' The first MultCode with UseCode set wins. The result is 0 when multiple
+                    ' codes are off, none is selected or the lookup throws, which cannot be told
+                    ' apart from a real index 0.
+                    For i = 0 To Me.Stages(0).MultCode.Count - 1
+                        If Me.Stages(0).MultCode(i).UseCode = True Then
+                            tempCodeIndex = Me.Stages(0).MultCode(i).UserCodeIndex
+                            Exit For
+                        End If
+                    Next
+                End If
+            Catch ex As Exception
+
+            End Try
+
+            Return tempCodeIndex
+        End Function
+        Public Function Return_UserCodeIndex() As Integer
+            Dim tempCodeIndex As Integer = 0
+            tempCodeIndex = Me.Return_CurrentUserSoilCode
+            Return tempCodeIndex
+        End Function
+
+        Public Sub PassFromLinkedDesignSection(ByRef DSindex As Integer)
+            Try
+                If Me.LinkToDesignSection = True Then
+                    ' A section linked to itself is not copied. Errors during the copy are
+                    ' ignored.
+                    If Me.LinkIndex <> DSindex Then
+                        Copy_DesignSection(Project3D.DesignSections(Me.LinkIndex), Me, True, True, True, True, True, True, False, False, False, False)
+                    End If
+                End If
+            Catch
+
+            End Try
+        End Sub
+
+        Public Sub AdjustModelBottom()
+            Dim tempBottom As Double
+            Dim increment As Double
+
+            ' The start value is 5 above Bottom in every unit system; only the rounding step
+            ' switches to 2 when UnitSystem > 1. With no supports the start stays above Bottom, so
+            ' nothing changes.
+            tempBottom = Me.ProjectInfo.Bottom
+            increment = 5  'use 5 m minimum increment
+
+            tempBottom += increment
+
+            If Me.ProjectInfo.UnitSystem > 1 Then
+                increment = 2
+            End If
+
+            For Each HP In Me.Supports
+                ' The tip elevation is Z minus MaxDepth times the sine of the angle in degrees, so
+                ' a 90 degree pile reaches the full MaxDepth below Z.
+                tempBottom = Math.Min(HP.MyPile.Z - Me.Stages(0).HelicalSettings.MaxDepth * Math.Sin(HP.MyPile.Angle * Math.PI / 180), tempBottom)
+                'round tempbottom to 5 increment
+                tempBottom = Int(tempBottom / increment) * increment
+                tempBottom -= increment 'always dig one deeper
+
+
+            Next
+
+            ' The bottom is only ever lowered, and ProjectInfo and MyInfo get the same value.
+            If tempBottom < Me.ProjectInfo.Bottom Then
+                Me.ProjectInfo.Bottom = tempBottom
+                Me.MyInfo.Bottom = tempBottom
+
+            End If
+        End Sub
+
+
+        Public Sub CalculateDesignSection(ByRef MySoils As List(Of MODsoils.Soil), ByRef DSindex As Integer, ByRef P3 As Project3D_Deep)
+            ' Any runtime error jumps to the end and returns without a message. IsCalculated keeps
+            ' its last value, which is True once the simple or FEM pile analysis has finished.
+            On Error GoTo ERROR_eval
+            IsCalculated = False
+            Me.PassFromLinkedDesignSection(DSindex)
+
+            ' -1 marks that no SPT records exist; otherwise the stored index is kept.
+            If P3.SPT_Records Is Nothing Then
+                Me.SPTindex = -1
+            ElseIf P3.SPT_Records.Count <= 0 Then
+                Me.SPTindex = -1
+            End If
+
+            'analyze each helical pile in Me.HelicalPiles
+            'Local declarations
+            Dim notEnabled As Boolean
+            Dim analysisCalculator As MOD_PileSettlementAnalysis.PileAnalysisCalculator
+            'Set empty local Project information.
+            Dim TempSoils As New List(Of MODsoils.Soil)
+            'Copy all global Project soils to empty temp project information object. Do not copy results
+            For i As Integer = 0 To MySoils.Count - 1
+                TempSoils.Add(New MODsoils.Soil)
+                'copy original to temp
+                MySoils(i).CopyTo(TempSoils(i), False)
+            Next
+            IsCalculated = False
+
+            ' Cap and bridge modes turn off depth analysis in the stored settings of every stage,
+            ' not in a copy.
+            If Me.DeepFNDanalysisMode > 0 Then
+                'cycle through and set all stages to not perform depth analysis
+                For i = 0 To Me.Stages.Count - 1
+                    Me.Stages(i).HelicalSettings.PerformDepthAnalysis = False
+                Next
+
+            End If
+
+            analysisCalculator = New MOD_PileSettlementAnalysis.PileAnalysisCalculator
+
+            Dim TempHA_Settings As New List(Of Helical_Analysis_Settings)
+
+            '****temp fix
+            'FILL IN SOIL EQUATIONS //Temp fix only
+            If Me.Stages(0).HelicalSettings.SoilFrictionFromSPT > 0 Then
+                Me.Soil_Equation.SoilFrictionSPT_Equation = Me.Stages(0).HelicalSettings.SoilFrictionFromSPT
+            End If
+            If Me.Stages(0).HelicalSettings.Soil_EstimateE_FromSPT = True Then
+                Me.Soil_Equation.EstimateE_FromSPT = True
+            End If
+
+            If Me.Stages(0).HelicalSettings.Soil_EstimateSu_FromSPT = True Then
+                Me.Soil_Equation.EstimateE_FromSPT = True
+            End If
+
+            If Me.Stages(0).HelicalSettings.Soil_EstimateOCR_FromSPT = True Then
+                Me.Soil_Equation.EstimateKoOCR_FromSPT = True
+            End If
+            '****temp fix
+
+            For i As Integer = 0 To Me.GetNumberOfStages
+                Dim ana_HS As New Helical_Analysis_Settings(Me.ProjectInfo)
+                Me.Stages(i).HelicalSettings.CopyTo(ana_HS)
+                ana_HS.PerformTorqueAnalysis = Me.PerformTorqueAnalysis
+                ana_HS.TorqueFactorProfile = Me.TorqueFactorProfile
+
+                TempHA_Settings.Add(ana_HS)
+            Next
+
+            MOD_ScratchWriter.MyScratch.SetDefault()
+            MOD_ScratchWriter.MyScratch.DestinationFile = MOD_ScratchWriter.MyScratch.DestinationFolder & "AnalysisLog.TXT"
+            MOD_ScratchWriter.MyScratch.StartFile()
+            If Me.DeepFNDanalysisMode = 0 Then
+
+                If Me.ModelType = 1 Then
+                    'FEM deep
+                    Dim g As Boolean = Me.Supports(0).IsHelical
+                    If EnableFEM = False Then
+                        MsgBox("FEM module not enabled. Please visit Contoso Geotech to purchase.", vbOKOnly + vbExclamation, MyProgName & ": Warning")
+                        Exit Sub
+                    Else
+                        ' The order matters: the model is built and run in OpenSees, each pile's
+                        ' prerequisites are set, the output is imported, and only then does the
+                        ' post-analysis read the imported results.
+                        Me.runFEManalysisSinglePile(DSindex)
+                        For Each HP In Me.Supports
+                            analysisCalculator.FEMprerequisitesSingle(P3, TempSoils, Me, DSindex, HP.MyPile, TempHA_Settings, HP.MyRes, P3.Borings(Me.BoringIndex), HP.MyLoads, HP.myLoadsTrap, False, Nothing, Nothing, Nothing, Nothing, Nothing)
+                        Next
+
+                        Me.ImportOutputFEM(DSindex)
+
+                        'analyze post analysis
+                        For Each HP In Me.Supports
+                            analysisCalculator.FEMpostanalysisDesignSingle(TempSoils, Me, DSindex, HP.MyPile, TempHA_Settings, HP.MyRes, P3.Borings(Me.BoringIndex), HP.MyLoads, HP.myLoadsTrap, False, Nothing, Nothing, Nothing, Nothing, Nothing)
+                        Next
+                        Me.DetermineCriticalLoadsAndStages()
+
+                    End If
+                Else
+
+                    'Analyzes pile for each stage and soil case
+                    For Each HP In Me.Supports
+
+                        analysisCalculator.Analyze(P3, TempSoils, Me, DSindex, HP.MyPile, TempHA_Settings, HP.MyRes, P3.Borings(Me.BoringIndex), HP.MyLoads, HP.myLoadsTrap, False, Nothing, Nothing, Nothing, Nothing, Nothing)
+
+
+
+
+                    Next
+                End If
+
+                Me.DetermineCriticalLoadsAndStages()
+
+            End If
+
+            MOD_ScratchWriter.MyScratch.CloseFile()
+
+            ' This is set before the module checks and the cap or bridge design, so an early
+            ' return at the warnings below still leaves the section marked calculated.
+            Me.IsCalculated = True
+
+            'Check if lateral pile analysis module is enabled
+            If MOD_PileSettlementAnalysis.EnableLateralPileAnalysis = False Then
+                For Each HP In Me.Supports
+                    For i = 0 To Me.GetNumberOfStages()
+                        If HP.MyLoads.TotalLoadXmax(i) <> 0 Then
+                            notEnabled = True
+                            Exit For
+                        End If
+                    Next
+                    If notEnabled = True Then
+                        Exit For
+                    End If
+                Next
+            End If
+            If notEnabled = True Then
+                MsgBox("Lateral pile analysis module not enabled. Please visit our website and purchase additional module.", vbOKOnly, MyProgName & ": Module not enabled")
+            End If
+
+            If Me.DeepFNDanalysisMode = 0 Then
+                For Each HP In Me.Supports
+                    HP.MyRes.UpdateLateralReportedDX(Me.Stages(0).HelicalSettings.LateralAssume, Me, False)
+                    HP.MyRes.UpdateLateralReportedDY(Me.Stages(0).HelicalSettings.LateralAssume, Me, False)
+                    HP.MyRes.UpdateLateralReportedCombined(Me.Stages(0).HelicalSettings.LateralAssume)
+                Next
+            End If
+
+            Dim WarnModuleString As String
+            Dim WarnModuleNotEnabled As Boolean
+
+            ' The cap module check runs only in release builds. A warning returns before any cap
+            ' or bridge design.
+            If ModMain.VersionRelease Then
+                WarnModuleNotEnabled = Warnforcaps(WarnModuleString)
+            End If
+
+            If WarnModuleNotEnabled = True Then
+                MsgBox(WarnModuleString, vbOKOnly, MyProgName & ": Module not enabled")
+                Exit Sub
+            End If
+
+            If Me.DeepFNDanalysisMode = 1 Then
+                If Me.ModelType = 1 Then
+                    'check deep flag
+                    If ModMain.EnableFEM = False Then
+                        MsgBox("FEM module not enabled. Please visit Contoso Geotech to purchase.", vbOKOnly + vbExclamation, MyProgName & ": Warning")
+                        Exit Sub
+                    End If
+
+
+                    'FEM deep
+                    'set wave pressures
+                    For Each PC In Me.Footings
+                        ' Results are resized to the stage count before the side wall and wave
+                        ' pressures fill them.
+                        PC.RES.Reset(P3.DesignSections(DSindex).GetNumberOfStages)
+                        MOD_DeepCalculator.DeepCalculatorSimple.SetSideWallResultsForFooting(P3.DesignSections(DSindex), PC, P3)
+                        Call New MOD_PileSettlementAnalysis.PileAnalysisCalculator().CalculateWaveAndFlowPressuresForAllStagesSingleFooting(P3.DesignSections(DSindex), PC, PC.RES, P3, True)
+                    Next
+
+                    'set piles to helicals
+                    For i = 0 To Me.Footings(0).Piles.Count - 1
+                        Dim temp As Boolean = Me.Footings(0).Piles(i).MyPile.IsHelical
+                    Next
+
+
+                    'lateral analysis of a pile group
+                    Me.runFEManalysisSinglePilegroup(DSindex)
+
+                    For Each PC In Me.Footings
+                        analysisCalculator.RunPrerequisitesForFEM(PC, Me, DSindex, TempSoils, Me.UseDefaultPileAnalysisProfiles, TempHA_Settings, P3)
+                    Next
+
+                    Me.ImportOutputFEM(DSindex)
+
+                    'scan back into the model
+                    For FN As Integer = 0 To P3.DesignSections(DSindex).Footings.Count - 1
+                        Dim PC As MOD_Footings.Footing = P3.DesignSections(DSindex).Footings(FN)
+
+                        ' The maxima are zeroed so the ratios reflect only this run.
+                        PC.RAT_MAX_STR = 0
+                        PC.RAT_MAX_STR_MOMENT = 0
+                        PC.RAT_MAX_STR_SHEAR = 0
+
+                        analysisCalculator.SetPileCombinedDXallStages(PC.Piles)
+                        analysisCalculator.SetCombinedMomentsAllStages(PC.Piles)
+                        analysisCalculator.CalculatePileCapsAndChecksAllStages(PC, P3.DesignSections(DSindex), False, True)
+                        analysisCalculator.Set3DgraphCapResults(PC)
+                        analysisCalculator.SummarizeCriticalLateralPileResultsFooting(PC)
+
+                        analysisCalculator.SetCriticalSummaryResults(PC.RES.CapSummaryResults, PC.CapMeshResults)
+
+
+                    Next
+                Else
+                    For Each PC In Me.Footings
+                        analysisCalculator.AnalyzePileCapComplete(PC, Me, DSindex, TempSoils, Me.UseDefaultPileAnalysisProfiles, TempHA_Settings, P3)
+                    Next
+                End If
+
+                'now run global design
+                If Me.Footings.Count > 0 Then
+                    If Me.ModelType = 1 Then
+                        For fn = 0 To Me.Footings.Count - 1
+                            ' FEM cap results must be passed before the critical loads are
+                            ' determined from them.
+                            MOD_PileSettlementAnalysis.PileAnalysisCalculator.PassCapResultsFrom3DFEM(Me.Footings(fn), Me, fn)
+                        Next
+                    End If
+                    DetermineCriticalLoadsAndStagesFootings(True)
+
+                    If EnablePileCapDesign Then
+                        Dim fn As Integer = -1
+                        For Each PC In Me.Footings
+                            fn += 1
+                            MOD_SlabStripGenerator.SlabStripGenerator.CalculateStripsForFooting(PC, Me.ProjectInfo, Me, fn)
+                        Next
+
+                        'set strip global
+                        Me.SetFootingStripGlobal(DSindex, P3)
+                        For Each PC In Me.Footings
+                            ' These are cleared so repeated runs do not append stage results.
+                            PC.PunchingResults.StageRes.Clear()
+                            PC.PunchingResults.StageResTension.Clear()
+                            MOD_SlabStripGenerator.SlabStripGenerator.CalculatePunchingZones(PC, Me)
+                        Next
+                        ' Punching zones are computed for all footings before any capacities are
+                        ' checked.
+                        For Each PC In Me.Footings
+                            MOD_SlabStripGenerator.SlabStripGenerator.CalculatePunchingCapacitiesAndChecks(PC, Me)
+                        Next
+                    End If
+
+                End If
+
+                Me.IsCalculated = True
+
+            ElseIf Me.DeepFNDanalysisMode = 2 Then
+                'bridge model
+                For i = 0 To Me.GetNumberOfStages
+                    ' The last character of OpenSeesDIR is dropped, since the path is expected to
+                    ' end with a separator. Every stage gets its static analysis before the design
+                    ' runs once.
+                    Me.BridgeAnalysis.PerformStaticAnalysis(i, Me, DSindex, TempSoils, ModMain.OpenSeesDIR.Substring(0, ModMain.OpenSeesDIR.Length - 1))
+                Next
+                Me.BridgeAnalysis.Bridgemodel.design(Me, analysisCalculator)
+
+            End If
+
+
+            Exit Sub
+ERROR_eval:
+        End Sub
+
+        Public Sub CalculateFEMsingle()
+
+        End Sub
+
+        Public Sub calculateFEMpilegroup()
+
+        End Sub
+
+        Public Sub CalculateAllLoads()
+            'calculate load groups for all piles
+            For Each S In Me.Supports
+                S.MyLoads.CalculateAllLoadsAllStages(Me)
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Identifies all other design sections that share the same parent section. Returns an integer list of design section indexes.
+        ''' </summary>
+        ''' <param name="MyDSindex">Integer design section index</param>
+        ''' <param name="DS">Array of design sections (pass Project3D.DesignSections)</param>
+        ''' <returns>A list of integers corresponding to similar linked design section indexes</returns>
+        Public Function GetListOfLinkedDesignSections(ByRef MyDSindex As Integer, ByRef DS() As MOD_DesignSection.DesignSection) As List(Of Integer)
+            ' The list holds sections that share this section's parent as given by GetMyDSparent,
+            ' excluding this section itself.
+            Dim L As New List(Of Integer)
+            Dim ParentIndex As Integer = MOD_DesignSection.GetMyDSparent(DS, MyDSindex)
+            For i = 0 To DS.GetUpperBound(0)
+                If i <> MyDSindex Then
+                    If MOD_DesignSection.GetMyDSparent(DS, i) = ParentIndex Then
+                        L.Add(i)
+                    End If
+                End If
+            Next
+            Return L
+        End Function
+
+        Public Sub SetFootingStripGlobal(ByRef DSindex As Integer, ByRef P3 As Project3D_Deep)
+            Dim L As List(Of Integer) = Me.GetListOfLinkedDesignSections(DSindex, P3.DesignSections)
+
+            If L.Count > 0 Then
+                For Each D In L
+                    If P3.DesignSections(D).IsCalculated Then
+                        ' Footings are matched by position. Sections that are not calculated or
+                        ' have a different footing count are skipped.
+                        If P3.DesignSections(D).Footings.Count = Me.Footings.Count Then
+                            For fn = 0 To Me.Footings.Count - 1
+                                Me.Footings(fn).PassMatchSlabStripGlobalMax(P3.DesignSections(D).Footings(fn))
+                            Next
+                        End If
+                    End If
+                Next
+            End If
+        End Sub
+
+        Public Function UseFE() As Boolean
+            If Me.ModelType = 1 Then
+                Return True
+            Else
+                Return False
+            End If
+        End Function
+
+        'FEM single helical pile
+
+        Public Sub runFEManalysisSinglePile(ByRef DSindex As Integer)
+            ImportModelinSystematicFEMSingle()
+            Me.systematicFEMmodel.GenerateMesh()
+            'build the model in OpenSees
+            Me.systematicFEMmodel.ConstructModel()
+            'run model and store in folder
+            If My.Computer.FileSystem.DirectoryExists(OpenSeesDIR & "FEM\DS" & DSindex & "\") = False Then
+                My.Computer.FileSystem.CreateDirectory(OpenSeesDIR & "FEM\DS" & DSindex & "\")
+            End If
+            Me.systematicFEMmodel.RecordModelOPENSEES(OpenSeesDIR & "FEM\DS" & DSindex & "\", "FEManalysis")
+            Me.systematicFEMmodel.runAnalysisOPENSEES(OpenSeesDIR, "FEM/DS" & DSindex & "/FEManalysis")
+        End Sub
+        'FEM single pile group
+        Public Sub runFEManalysisSinglePilegroup(ByRef DSindex As Integer)
+            ImportModelinSystematicFEMsinglepilegroup()
+            Me.systematicFEMmodel.GenerateMesh()
+            'build the model in OpenSees
+            Me.systematicFEMmodel.ConstructModel()
+            'run model and store in folder
+            If My.Computer.FileSystem.DirectoryExists(OpenSeesDIR & "FEM\DS" & DSindex & "\") = False Then
+                My.Computer.FileSystem.CreateDirectory(OpenSeesDIR & "FEM\DS" & DSindex & "\")
+            End If
+            ' The pile-group run uses the same folder and FEManalysis name as the single-pile run.
+            Me.systematicFEMmodel.RecordModelOPENSEES(OpenSeesDIR & "FEM\DS" & DSindex & "\", "FEManalysis")
+            Me.systematicFEMmodel.runAnalysisOPENSEES(OpenSeesDIR, "FEM/DS" & DSindex & "/FEManalysis")
+        End Sub
+
+    End Class
+
+
+End Module

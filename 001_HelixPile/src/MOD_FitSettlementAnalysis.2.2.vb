@@ -1,0 +1,3 @@
+Partial Module MOD_FitSettlementAnalysis
+
+End Module

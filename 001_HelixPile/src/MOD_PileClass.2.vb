@@ -1,0 +1,211 @@
+Partial Module MOD_PileClass
+    Partial Public Class Pile
+
+
+        ''' <summary>
+        ''' Draws geotechnical capacity against depth for load case MyN. The graph is MyWidth pixels
+        ''' wide and shares the vertical scale and range of the main drawing (MyGS, SCLy).
+        ''' </summary>
+        Public Sub DrawDepthCapGraph(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, MyInfo As MODprojectInfo.ProjectInformation, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphSetting, ByRef DS As DesignSection)
+            ' Any error jumps to Err_. Normal flow also falls through to that label, so the
+            ' overlay lines below are drawn in both cases.
+            On Error GoTo Err_
+            '************************************************************************************************************
+            'Setup new graph for this plot
+            '************************************************************************************************************
+            Dim GS As New GraphSetting
+            Dim Xmax, Xmin As Double
+            Dim ResultString As String
+            Dim xloc, yloc As Integer
+            ResultString = "Comp. GEO Cap."
+            'this implies fx is in compression
+            If MyRes.Fx(MyN) >= 0 Then
+                Xmax = Mod_Math.Array_FindMax(MyRes.FdepthCOMP)
+                Xmax = Math.Max(Xmax, MyRes.PultGEO(MyN))
+                If DrawMyResults(41) Then Xmax = Math.Max(Xmax, Mod_Math.Array_FindMax(MyRes.FdepthCOMP_ULT))
+                ' The applied load is included so its vertical line fits inside the axis.
+                Xmax = Math.Max(Xmax, MyRes.Fx(MyN))
+            Else
+                Xmax = Mod_Math.Array_FindMax(MyRes.FdepthTEN)
+                Xmax = Math.Max(Xmax, MyRes.PultGEOtension(MyN))
+                ' Tension Fx is negative, so its magnitude is used against the positive capacity
+                ' axis.
+                Xmax = Math.Max(Xmax, Math.Abs(MyRes.Fx(MyN)))
+                ResultString = "Tension GEO Cap."
+            End If
+            If MyRes.PYresponse IsNot Nothing AndAlso MyRes.PYresponse(MyN).P IsNot Nothing Then
+                Dim TempMax As Double = Mod_Math.Array_FindMax(MyRes.PYresponse(MyN).P)
+                Xmax = Math.Max(Xmax, TempMax)
+            End If
+            If DrawMyResults(37) Then Xmax = Math.Max(Xmax, MyRes.PallSTR(MyN))
+            If DrawMyResults(38) Then Xmax = Math.Max(Xmax, MyRes.PultSTR(MyN))
+            GS.Xmax = Xmax
+            GS.Xmin = 0
+            'set up reasonable grid spacing
+            GS.MajorGridX = 10
+            GS.MinorGridX = 5
+            Select Case MyInfo.UnitSystem
+                Case UnitSystems.Metric
+                    Xmin = 0
+                    GS.MajorGridX = 10
+                    GS.MinorGridX = 5
+                Case Is >= UnitSystems.US
+                    Xmin = 0
+                    GS.MajorGridX = 50
+                    GS.MinorGridX = 10
+            End Select
+            'adjust this to the nearest major grid markers
+            GS.Xmax = Int(Xmax / GS.MinorGridX) * GS.MinorGridX
+            ' Round up to the next minor grid multiple, e.g. Xmax 137 with US minor 10 gives 130,
+            ' then 140.
+            If GS.Xmax < Xmax Then
+                GS.Xmax += GS.MinorGridX
+            End If
+            'make sure we don't have TOO many grid lines in terms of x
+            'this loop just double the grid size until we have a manageable number of grid lines
+            If (Xmax - Xmin) / GS.MajorGridX > 5 Then
+                ' Doubles both grid sizes until the range spans at most 5 major intervals. Only
+                ' the local Xmax and Xmin are rounded here, not GS.Xmax. Example: US, Xmax 600:
+                ' major 50 gives 12, 100 gives 6, 200 gives 3, so it stops at 200.
+                Do While (Xmax - Xmin) / GS.MajorGridX > 5
+                    GS.MajorGridX *= 2
+                    GS.MinorGridX *= 2
+                    If -Int(Math.Abs(Xmin / GS.MajorGridX)) * GS.MajorGridX <> Xmin Then
+                        Xmin = -Int(Math.Abs(Xmin / GS.MajorGridX)) * GS.MajorGridX - GS.MajorGridX
+                    Else
+                        Xmin = -Int(Math.Abs(Xmin / GS.MajorGridX)) * GS.MajorGridX
+                    End If
+                    If Int(Xmax / GS.MajorGridX) * GS.MajorGridX <> Xmax Then
+                        Xmax = Int(Xmax / GS.MajorGridX) * GS.MajorGridX + GS.MajorGridX
+                    Else
+                        Xmax = Int(Xmax / GS.MajorGridX) * GS.MajorGridX
+                    End If
+                Loop
+            End If
+            'now adjust the xmax because for columns it is nice to put the column  on a grid line
+            GS.Xmax = (Math.Abs((GS.Xmax - GS.Xmin) / GS.MajorGridX) - Int(((GS.Xmax - GS.Xmin) / GS.MajorGridX))) * GS.MajorGridX + GS.Xmax
+            'set up DRAWING parameters
+            GS.XaxisPen = New Pen(Color.Black)
+            GS.XaxisPen.Width = 1
+
+            GS.UseAutoScale = False
+
+            'major grid also represents the axis markers
+            GS.MajorGridPenX = New Pen(Color.DarkGray)
+            GS.MajorGridPenX.Width = 1
+            GS.MajorGridPenY = New Pen(Color.LightGray)
+            GS.MajorGridPenY.Width = 1
+            'minor grid will give the vertical light grey lines
+            GS.MinorGridPenX = New Pen(Color.LightGray)
+            GS.MinorGridPenX.Width = 1
+            GS.MinorGridPenY = New Pen(Color.DarkGray)
+            GS.MinorGridPenY.Width = 1
+            GS.LegendLocate = 3
+            GS.ShowLegend = True
+
+            'length of the major tick marks in pixels
+            GS.TickSizeX = 8
+            GS.TickSizeY = 10
+
+            '************************** Axis and grids ********************
+            GS.UseMajorGridX = True
+            GS.UseMajorGridY = True
+            GS.UseMajorTickX = True
+            GS.UseMajorTickY = True
+
+            GS.UseMinorGridX = False
+            GS.UseMinorGridY = False
+            GS.UseMinorTickX = True
+            GS.UseMinorTickY = False
+
+            ' Depth increases downward, matching the pile drawing.
+            GS.ReverseY = True
+            GS.Xtitle = ResultString & MyInfo.UnitF
+            GS.ScaleY = SCLy
+            GS.UseAutoScale = False
+            GS.ReverseX = False
+            ' The main drawing's vertical range is reused so capacity values line up with pile
+            ' elevations.
+            GS.Ymax = MyGS.Ymax
+            GS.Ymin = MyGS.Ymin
+            GS.CustomLocateZeroX = True
+            ' Places the graph so its right end sits 30 px left of the right edge of the project
+            ' info, converted with the main drawing's scale.
+            xloc = Xo + (DS.ProjectInfo.Right - MyGS.Xmin) * MyGS.ScaleX - 30
+            xloc = xloc - MyWidth
+            ' The graph origin is at the pile head elevation.
+            yloc = Yo + (MyInfo.Top - MyPile.Z) * SCLy
+            GS.CustomLocation.X = xloc
+            GS.CustomLocation.Y = yloc
+            'find where we keep the x-axis in terms of "depth" which
+            'will correspond to where we keep the Z-axis otherwise
+            Dim ZdepthOffSet As Double = (MyGS.Xmin + ((xloc - Xo)) / MyGS.ScaleX)
+
+            'setup the new scale
+            GS.ScaleX = MyWidth / (GS.Xmax - GS.Xmin)
+            If MyRes.Fx(MyN) < 0 Then
+                GS.Xtitle = "Tension GEO Cap." & MyInfo.UnitF
+            End If
+            ' The axis is drawn 20 px above the pile head.
+            Call DrawXAxis(g, xloc, yloc - 20, GS, MyFontTitle, MyFont)
+
+            'setup values in terms of pile depth instead of actual depth.
+            Dim UB As Integer = MyRes.Zdepth.GetUpperBound(0)
+            Dim ZdepthPile(UB) As Double 'Pile depth, up to 0'
+            For i As Integer = 0 To UB
+                ' Converts distance along the pile to elevation using the pile angle in degrees.
+                ' Example: Z 100, Zdepth 10, Angle 30 gives 100 - 10 * 0.5 = 95. At 90 the full
+                ' distance counts.
+                ZdepthPile(i) = MyPile.Z - MyRes.Zdepth(i) * Math.Sin(MyPile.Angle * Math.PI / 180)
+            Next
+            'Draw the GEO cap
+            If MyRes.Fx(MyN) >= 0 Then
+                If DrawMyResults(41) Then
+                    Draw_NewSingleArrayGraph(g, MyRes.FdepthCOMP_ULT, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(41), GS.ScaleX, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(41).MyFillBrush, False, GS, 2, MyFont)
+                    ' The trackers are registered after drawing so they can map cursor positions
+                    ' on this graph. The last argument marks tension (True) or compression
+                    ' (False).
+                    Call MOD_PileResultsTracker.PileResultsTracking.SetFromGEOULT(MyN, Me, MyGS, ZdepthOffSet, Xo, Yo, GS, False)
+                End If
+                Draw_NewSingleArrayGraph(g, MyRes.FdepthCOMP, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(28), GS.ScaleX, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(28).MyFillBrush, False, GS, 2, MyFont)
+
+                Call MOD_PileResultsTracker.PileResultsTracking.SetFromGEOALL(MyN, Me, MyGS, ZdepthOffSet, Xo, Yo, GS, False)
+            Else
+                'Tension loads
+                If DrawMyResults(41) Then
+                    Draw_NewSingleArrayGraph(g, MyRes.FdepthTEN_ULT, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(41), GS.ScaleX, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(41).MyFillBrush, False, GS, 2, MyFont)
+                    Call MOD_PileResultsTracker.PileResultsTracking.SetFromGEOULT(MyN, Me, MyGS, ZdepthOffSet, Xo, Yo, GS, True)
+                End If
+                Draw_NewSingleArrayGraph(g, MyRes.FdepthTEN, ZdepthPile, 1, GS, ModMain.DrawResultsSettings(28), GS.ScaleX, xloc, Xo, Yo, False, "", 2, DrawResultsSettings(28).MyFillBrush, False, GS, 2, MyFont)
+
+                Call MOD_PileResultsTracker.PileResultsTracking.SetFromGEOALL(MyN, Me, MyGS, ZdepthOffSet, Xo, Yo, GS, True)
+
+            End If
+
+' The overlays are vertical lines running from the pile head to the last ZdepthPile elevation.
+Err_:
+            Dim Xarr(1) As Double, yarr(1) As Double
+            yarr(0) = MyPile.Z
+            yarr(1) = ZdepthPile(UB) 'Pile depth
+            If DrawMyResults(26) Then
+                ' The magnitude is used so a tension load plots on the same positive axis as the
+                ' capacity.
+                Xarr(0) = Math.Abs(MyRes.Fx(MyN))
+                Xarr(1) = Xarr(0)
+                Draw_NewSingleArrayGraph(g, Xarr, yarr, 1, GS, ModMain.DrawResultsSettings(26), GS.ScaleX, xloc, Xo, Yo, True, "", 2, Brushes.LightBlue, False, GS, 2, MyFont)
+            End If
+            If DrawMyResults(37) Then
+                Xarr(0) = Math.Abs(MyRes.PallSTR(MyN))
+                Xarr(1) = Xarr(0)
+                Draw_NewSingleArrayGraph(g, Xarr, yarr, 1, GS, ModMain.DrawResultsSettings(37), GS.ScaleX, xloc, Xo, Yo, True, "", 2, Brushes.LightBlue, False, GS, 2, MyFont)
+            End If
+            If DrawMyResults(38) Then
+                Xarr(0) = Math.Abs(MyRes.PultSTR(MyN))
+                Xarr(1) = Xarr(0)
+                Draw_NewSingleArrayGraph(g, Xarr, yarr, 1, GS, ModMain.DrawResultsSettings(38), GS.ScaleX, xloc, Xo, Yo, True, "", 2, Brushes.LightBlue, False, GS, 2, MyFont)
+            End If
+
+        End Sub
+
+    End Class
+End Module

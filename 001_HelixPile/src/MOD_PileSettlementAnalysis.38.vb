@@ -1,0 +1,427 @@
+Imports DevExpress.XtraPrinting.Native
+Imports System.Math
+Imports CBIOS4NET
+Imports HelixPile.HelicalPileResults
+Imports OpenSees
+
+Partial Module MOD_PileSettlementAnalysis
+    Partial Public Class PileAnalysisCalculator
+
+
+        ''' <summary>
+        ''' Builds one settings object per pile, in the order of F.Piles, for stage MyN. Callers
+        ''' index the result by the same pile position.
+        ''' </summary>
+        Function SetPileGroupHelicalAssumptionsListForFTstage(ByRef MyN As Integer, ByRef F As Footing, ByRef DS As DesignSection, ByRef UseProfiles As Boolean) As List(Of Helical_Analysis_Settings)
+
+            Dim hp_list As New List(Of Helical_Analysis_Settings)
+
+            If UseProfiles = True Then
+                For i = 0 To F.Piles.Count - 1 Step 1
+                    Dim pile As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, PileAnalysisProfiles)
+
+                    pile.H.LateralAssume.AnalysisType = PyAnalysis_Type.NONE
+                    pile.H.LateralAssume.HeadIsFixedForRotation = F.PilesAreFixed
+
+                    pile.H.LateralAssume.SetDefaultDX(DS.ProjectInfo)
+                    pile.H.PerformSettlementAnalysis = True
+
+                    Dim hp As New Helical_Analysis_Settings(DS.ProjectInfo)
+                    Dim hpBase = DS.Stages(MyN).HelicalSettings
+                    ' Each pile gets its own settings object, seeded from the stage settings,
+                    ' then overridden for the group run.
+                    hpBase.CopyTo(hp)
+                    ' The group run switches off the separate lateral analysis and depth
+                    ' analysis and switches on settlement. Only the pile head fixity comes
+                    ' from the footing.
+                    hp.LateralAssume.AnalysisType = PyAnalysis_Type.NONE
+                    hp.LateralAssume.HeadIsFixedForRotation = F.PilesAreFixed
+
+
+                    hp.PerformSettlementAnalysis = True
+                    hp.PerformDepthAnalysis = False
+                    hp.BearingCapacityFormulation = pile.H.BearingCapacityFormulation
+                    hp.Shaft_Friction_Method = pile.H.Shaft_Friction_Method
+                    hp.MyTB.Adhesion_Mode = pile.H.MyTB.Adhesion_Mode
+                    ' A profile DFRC of zero or less keeps the stage value.
+                    If pile.H.DFRC > 0 Then hp.DFRC = pile.H.DFRC
+
+                    hp_list.Add(hp)
+                Next
+            Else
+
+                ' Without profiles, every pile gets identical settings taken from the stage.
+                For i = 0 To F.Piles.Count - 1 Step 1
+
+
+                    Dim hp As New Helical_Analysis_Settings(DS.ProjectInfo)
+                    DS.Stages(MyN).HelicalSettings.CopyTo(hp)
+                    hp.LateralAssume.AnalysisType = PyAnalysis_Type.NONE
+                    hp.LateralAssume.HeadIsFixedForRotation = F.PilesAreFixed
+                    hp.PerformSettlementAnalysis = True
+                    hp.PerformDepthAnalysis = False
+
+                    hp_list.Add(hp)
+                Next
+
+            End If
+
+            Return hp_list
+
+        End Function
+        ''' <summary>
+        ''' SP, HA, MyAxLoads and the PYred arrays must hold at least F.Piles.Count entries in
+        ''' the same pile order as F.Piles. The PYred Pred lists are indexed by stage.
+        ''' </summary>
+        Sub PerformPYAnalysisPilegroup(ByRef F As Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, ByVal OptRecalcCap As Boolean, ByRef DS As DesignSection, ByRef SP As List(Of FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), ByRef MyAxLoads As List(Of LoadGroup), ByRef MyLoadsTrap As List(Of TrapLoadGroup), ByRef Pred() As PYred, ByRef PRedAxial() As PYred, ByRef PRedAxialBearing() As PYred, ByRef Predxx() As PYred, ByRef Predyy() As PYred, ByRef PYraftC As PYresponse, ByRef MySoils As List(Of Soil), ByRef tempFTC As FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer, ByRef P3 As Project3D_Deep)
+
+            Dim Pile As New List(Of PyPile)
+
+            Dim Eqx_temp, Eqy_temp, EQZ_temp As Double
+            Dim MyCode1 As General_SoilCode = New General_SoilCode
+            Reset_SoilCode(MyCode1)
+
+            DS.Return_TempUserCode(iST, DS.Return_UserCodeIndex, MyCode1)
+
+            Eqx_temp = DS.Return_EQx(iST, MyCode1)
+            Eqy_temp = DS.Return_EQy(iST, MyCode1)
+            EQZ_temp = DS.Return_EQz(iST, MyCode1)
+
+            'flag for pile raft
+            If F.TreatAsPileRaft = True Then Call SetFreeLengthForInternalPilesAuto(iST, F, DS, MySoils, PRedAxial, P3)
+
+            For i = 0 To F.Piles.Count - 1
+
+                Call AdjustPYfactorsForLatAnalysis(Pred(i).Pred, HA(i), iST, SP(i).MyPile.MyPile.GetLength())
+
+
+                Dim x As Double = SP(i).MyPile.MyPile.X
+                ' The boring and the water table are taken where the pile crosses the ground
+                ' surface. For a battered pile this differs from the head X.
+                Dim Locj As Point = SP(i).MyPile.MyPile.PileSurfaceIntersect(iST, DS)
+                x = Locj.X
+
+
+                Dim Bor As Boring = DS.BoringAtX(x, iST, MySoils)
+
+
+                Dim myind As Integer = SP(i).MyPile.MyPile.Index
+
+                ' Non-helical piles use entry 0 of HelicalAnchors when pile properties are
+                ' added below.
+                If SP(i).MyPile.MyPile.IsHelical = False Then myind = 0
+
+                ' The axial springs must exist before the group factors below scale them.
+                Call SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(i), DS, SP(i).MyPile.MyPile, HA(i), SP(i).MyPile.MyRes, True)
+
+                ' In Y-reduction mode the factor enters inverted as the second multiplier. For
+                ' example, Pred 0.8 gives 1.25 and leaves the first multiplier at 1.0.
+                ' Otherwise Pred itself is the first multiplier. Pred must be nonzero in
+                ' Y-reduction mode.
+                If PRedAxial(i).IsYreduction = True Then
+
+                    Call AdjustStressPointAxialPY(SP(i).MyPile.MyRes.StressPoints(iST), 1.0, 1 / PRedAxial(i).Pred(iST), 0)
+
+                Else
+
+
+                    Call AdjustStressPointAxialPY(SP(i).MyPile.MyRes.StressPoints(iST), PRedAxial(i).Pred(iST), 1.0, 0)
+
+                End If
+                ' Plates may be absent. The tip plate below is used without a check, so it
+                ' must exist.
+                If SP(i).MyPile.MyRes.MyPlates IsNot Nothing Then
+
+
+                    For j = 0 To SP(i).MyPile.MyRes.MyPlates.GetUpperBound(0) Step 1
+                        If PRedAxialBearing(i).IsYreduction = True Then
+
+                            ' Compression and tension plate responses get the same bearing
+                            ' factor.
+                            Call AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyPlates(j).MyPY(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
+
+                            Call AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyPlates(j).MyPYtension(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
+
+                        Else
+
+                            Call AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyPlates(j).MyPY(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
+
+                            Call AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyPlates(j).MyPYtension(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
+
+                        End If
+
+
+                    Next
+
+                End If
+
+                If PRedAxialBearing(i).IsYreduction = True Then
+
+                    Call AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyTipPlate.MyPY(iST), 1.0, 1 / PRedAxialBearing(i).Pred(iST), 0)
+
+                Else
+
+                    Call AdjustPYresponseByFactors(SP(i).MyPile.MyRes.MyTipPlate.MyPY(iST), PRedAxialBearing(i).Pred(iST), 1.0, 0)
+
+                End If
+
+                'FOR BATTER PILES
+                Dim MyP As New PyPile
+                ' Two copies, one per plan direction, so the per-direction factors do not
+                ' change HA(i).LateralAssume.
+                Dim LAN1 As New LateralPileAnalysisAssumptions, LAN2 As New LateralPileAnalysisAssumptions
+
+                HA(i).LateralAssume.Copy(LAN1)
+                HA(i).LateralAssume.Copy(LAN2)
+
+                ' The X and Y group factors are blended linearly within each 90 degree
+                ' quadrant of the plan angle, and fully swap at 90 and 270. For example, at 30
+                ' degrees with X 0.6 and Y 0.9, ltemp is 1/3, giving X 0.7 and Y 0.8.
+                If SP(i).MyPile.AnglePlan <> 0.0 Then
+                    Dim Predxxp As New List(Of Double), Predyyp As New List(Of Double)
+
+                    Dim ANGXY As Double = Abs(SP(i).MyPile.AnglePlan)
+                    Dim ltemp As Double
+                    If ANGXY <= 90.0 Then
+                        ltemp = ANGXY / 90.0
+                        For j = 0 To Predxx(i).Pred.Count - 1
+                            Predxxp.Add(Predxx(i).Pred(j) + ltemp * (Predyy(i).Pred(j) - Predxx(i).Pred(j)))
+                            Predyyp.Add(Predyy(i).Pred(j) + ltemp * (Predxx(i).Pred(j) - Predyy(i).Pred(j)))
+                        Next
+                    ElseIf SP(i).MyPile.AnglePlan <= 180.0 Then
+                        ltemp = (ANGXY - 90.0) / 90.0
+                        For j = 0 To Predxx(i).Pred.Count - 1
+                            Predxxp.Add(Predyy(i).Pred(j) + ltemp * (Predxx(i).Pred(j) - Predyy(i).Pred(j)))
+                            Predyyp.Add(Predxx(i).Pred(j) + ltemp * (Predyy(i).Pred(j) - Predxx(i).Pred(j)))
+                        Next
+                    ElseIf ANGXY <= 270.0 Then
+                        ltemp = (ANGXY - 180.0) / 90.0
+                        For j = 0 To Predxx(i).Pred.Count - 1
+                            Predxxp.Add(Predxx(i).Pred(j) + ltemp * (Predyy(i).Pred(j) - Predxx(i).Pred(j)))
+                            Predyyp.Add(Predyy(i).Pred(j) + ltemp * (Predxx(i).Pred(j) - Predyy(i).Pred(j)))
+                        Next
+
+                    ElseIf ANGXY <= 360.0 Then
+                        ltemp = (ANGXY - 270.0) / 90.0
+                        For j = 0 To Predxx(i).Pred.Count - 1
+                            Predxxp.Add(Predyy(i).Pred(j) + ltemp * (Predxx(i).Pred(j) - Predyy(i).Pred(j)))
+                            Predyyp.Add(Predxx(i).Pred(j) + ltemp * (Predyy(i).Pred(j) - Predxx(i).Pred(j)))
+                        Next
+                    End If
+
+                    AdjustPYfactorsForLatAnalysisXY(Predxxp, LAN1, iST, SP(i).MyPile.MyPile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predyyp, LAN2, iST, SP(i).MyPile.MyPile.GetLength)
+
+                    MyP.inputGeneral(LAN1, LAN2, 0)
+
+                Else
+
+                    AdjustPYfactorsForLatAnalysisXY(Predxx(i).Pred, LAN1, iST, SP(i).MyPile.MyPile.GetLength)
+                    AdjustPYfactorsForLatAnalysisXY(Predyy(i).Pred, LAN2, iST, SP(i).MyPile.MyPile.GetLength)
+
+                    MyP.inputGeneral(LAN1, LAN2, 0)
+
+                End If
+
+                Dim wt As Double
+
+                Dim INDWAt As Integer
+                wt = Water_EL(iST, x, DS, INDWAt)
+
+                MyP.addWaterTable(wt, DS.Water.g)
+
+                ' Layers are numbered from 1. Each layer spans from its top elevation to the
+                ' next layer's top. The last layer extends down to elevation -100000.
+                For k = 1 To Bor.Nlayers
+                    Dim E1, E2 As Single
+                    E1 = Bor.EL(k)
+                    If k = Bor.Nlayers Then
+                        E2 = -100000.0
+                    Else
+                        E2 = Bor.EL(k + 1)
+                    End If
+
+                    MyP.addSoilLayer(MySoils(Bor.MyLayers(k).LayerIndx), E1, E2)
+
+                Next
+                If HA(i).LateralAssume.IgnoreGeorgiadisCorrect = False Then
+                    ' The correction is referenced to the top of the first layer.
+                    MyP.ImplementGeorgiadisCorrection(Bor.EL(1))
+                End If
+                MyP.addPileProperties(HelicalAnchors(myind), SP(i).MyPile.MyPile, SP(i).MyPile.MyRes)
+                MyP.addPointDynamicLoads(MyAxLoads(i), iST)
+
+                ' Prestress is read from F.Piles(i) while the other data come from SP(i), so
+                ' both lists must share pile order.
+                MyP.addPrestress(F.Piles.Item(i).MyPile.MyPile.IsPrestressed(iST), F.Piles.Item(i).MyPile.MyPile.Prestress(iST), F.Piles.Item(i).MyPile.MyPile.Lfree)
+
+                If MyLoadsTrap IsNot Nothing Then
+
+                    ' Trapezoid loads are optional per pile. A short list or a Nothing entry
+                    ' skips the pile.
+                    If MyLoadsTrap.Count > i AndAlso MyLoadsTrap(i) IsNot Nothing Then
+
+                        Call MyP.addTrapezoidLoads(MyLoadsTrap(i), iST)
+
+                    End If
+
+                End If
+
+                Pile.Add(MyP)
+            Next
+
+
+            ' One entry is appended to each group list per call, so the lists grow with every
+            ' stage analysed.
+            For i = 0 To F.Piles.Count - 1
+
+                'response lists to hold pile results for subsequent raft analysis
+                F.Piles(i).MyPile.MyRes.Px_Group.Pred.Add(Predxx(i).Pred(iST))
+                F.Piles(i).MyPile.MyRes.Py_Group.Pred.Add(Predyy(i).Pred(iST))
+
+                F.Piles(i).MyPile.MyRes.Pz_Group.Pred.Add(PRedAxial(i).Pred(iST))
+                F.Piles(i).MyPile.MyRes.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(i).Pred(iST))
+
+            Next
+
+            Dim pg As New Pilegroup
+
+            Dim xv As New List(Of Single), xy As New List(Of Single)
+
+            ' Cap pile coordinates are the pile head plan positions, not the surface
+            ' intersections used above.
+            For ii = 0 To F.Piles.Count - 1
+                xv.Add(F.Piles(ii).MyPile.X)
+                xy.Add(F.Piles(ii).MyPile.Y)
+            Next
+
+
+            Dim EX As Double
+            ' Metric systems scale the modulus by the inverse square of the length conversion,
+            ' because modulus is force per area. For example, ConvDX 2 gives EX 0.25.
+            If GeneralInfo.UnitSystem = UnitsEnum.SI Or GeneralInfo.UnitSystem = UnitsEnum.MKS Or GeneralInfo.UnitSystem = UnitsEnum.METRIC_DX Then
+                EX = 1.0 / (GeneralInfo.ConvDX() ^ 2)
+            Else
+                EX = GeneralInfo.ConvE()
+            End If
+
+            ' Loads are recalculated for all stages before their values are passed to the cap.
+            If F.LoadingMode = LoadMode.ASPEC_Loads Then
+                For Each GROUP In F.MyLoads
+                    Call GROUP.CalculateAllLoadsAllStages(DS)
+
+                Next
+
+            End If
+
+            Dim PL, PM, PS As Double
+
+            PL = 1.0
+            PM = 1.0
+            PS = 1.0
+
+            ' The direction signs start at 1 and keep that value unless the footing sets them.
+            Call F.GetPositiveLoadingDirections(iST, DS, PS, PL, PM)
+
+            ' This is the larger of F_LV and F_LP of the first code set. With AASHTO
+            ' definitions it is the larger of the live and dead maxima. For example, 1.6 and
+            ' 1.2 give 1.6.
+            Dim LoadFactorMax As Double = Max(MyCode1.S(0).F_LV, MyCode1.S(0).F_LP)
+            If MyCode1.HasAASHTOdefs Then
+                LoadFactorMax = Max(MyCode1.S(0).FS_LiveLoad.ValMax, MyCode1.S(0).FS_DeadLoad.ValMax)
+            End If
+            Call PassPointLoadsToPileCapGroup(F, iST, pg, LoadFactorMax)
+
+            Call PassAreaLoadsToPileCapGroup(F, iST, pg, MyCode1, DS, PS)
+
+            Call PassLineLoadsToPileCapGroup(F, iST, pg, MyCode1, PL, PM, PS)
+
+            ' Cleared so that ALLSPRINGS at the end holds only the sidewall springs added in
+            ' this call, not those from an earlier stage.
+            F.RunTimeSidewallSprings.Clear()
+            Dim SKIP_UPLIFT_FOR_SIDEWALL As Boolean = DS.Stages(iST).WaveSettings.FootingIncludeUplift
+            If F.UseSideWalls = True Then Call PassSideWallLoadsToPileCapGroup(F, iST, DS, pg, SKIP_UPLIFT_FOR_SIDEWALL)
+            If F.UseSideWalls = True Then Call PassSideWallSoilPointLoadsPileCapGroup(F, iST, pg)
+            If F.UseSideWalls = True Then Call PassSideWallSoilspringsPileCapGroup(F, iST, P3.Soils, pg, DS.GetNumberOfStages())
+            ' Earthquake loads are added only when at least one component is nonzero.
+            If Eqx_temp <> 0 Or Eqy_temp <> 0 Or EQZ_temp <> 0 Then Call PassearthquakeLoadsToPileCapGroup(F, pg, Eqx_temp, Eqy_temp, EQZ_temp)
+
+            'call GeneratePathPTS Always, to remove the corners.
+            Dim PTSX() As Double, PTSY() As Double
+            F.GeneratePathPTS(PTSX, PTSY, True, False)
+            Dim MND As New List(Of MeshNodeGMSH)
+            ' Nodes are added last point first, which reverses the direction of the path
+            ' returned above.
+            For i = 0 To PTSX.GetUpperBound(0)
+                MND.Add(New MeshNodeGMSH(0, PTSX(PTSX.GetUpperBound(0) - i), PTSY(PTSX.GetUpperBound(0) - i), 0))
+            Next
+
+            ' Restraint springs go onto the slab here and are also included in ALLSPRINGS for
+            ' the model.
+            For i = 0 To F.RestrainSlabSprings.Count - 1
+                pg.slab.Springs.Add(F.RestrainSlabSprings(i))
+            Next
+
+            Dim gmsh1 As String = GMSHdirectory
+
+            Dim Esteel As Double
+            Dim Usteel As Double
+            Dim gsteel As Double
+            ' Concrete properties are the default. Only MaterialType 1 replaces them with
+            ' steel.
+            Esteel = Concrete(F.ConcMatIndex).E()
+            Usteel = Concrete(F.ConcMatIndex).v()
+            gsteel = Concrete(F.ConcMatIndex).g()
+
+
+            If F.MaterialType = 1 Then
+                Esteel = Steel(F.SteelMatIndex).E()
+                Usteel = Steel(F.SteelMatIndex).v()
+                gsteel = Steel(F.SteelMatIndex).g()
+            End If
+            ' Only the modulus is converted by EX. Poisson's ratio and unit weight are passed
+            ' unchanged.
+            pg.DefineSlabandPiles(gmsh1, MND, F.T, F.x, F.y, F.z, EX * Esteel, Usteel, gsteel, Pile, xv, xy, F.IgnorePileCapWeight, F.RigidPerimeterConnection, F.THETA)
+            Call pg.AddSlabPostProcessing(F, MND, iST)
+            If DS.Stages(iST).HelicalSettings.LateralAssume.AnalysisType = PyAnalysis_Type.DYN Then Call pg.AddSlabPostProcessingdyn(F, MND, iST, DS.Stages(iST).HelicalSettings.LateralAssume.DYN_N)
+
+            If F.TreatAsPileRaft = True Then
+                ' Method 0 uses one lateral stiffness for the whole raft. Method 1 sets
+                ' springs at each point. Any other value adds no raft properties.
+                Select Case F.PileRaftSoilSpringMethod
+
+                    Case 0
+                        Dim KK As Double = tempFTC.SetLateralK(F, iST, F.x, F.y, MySoils, DS)
+                        Call pg.addraftproperties(PYraftC, F, KK)
+                    Case 1
+                        Try
+                            Call pg.addraftpropertiesAtEachPT(tempFTC, F, MySoils, 0.0, DQ, DS, OptUseBearingLimit, LoadMethod, qExpCorrectionMethod, iST)
+                        Catch ex As Exception
+                            ' A failure is only reported, and the model is still written
+                            ' without the per-point raft properties.
+                            MsgBox(ex.ToString)
+                        End Try
+
+
+                End Select
+
+            End If
+
+            Dim BASEDIRT As String = OpenSeesDIR
+            Dim ALLSPRINGS As New List(Of slabSpring)
+            ALLSPRINGS.AddRange(F.RunTimeSidewallSprings)
+            ALLSPRINGS.AddRange(F.RestrainSlabSprings)
+
+            ' The model is written under the OpenSees directory with the fixed name, so each
+            ' call replaces the previous group model.
+            pg.CreateTclModel(BASEDIRT, "PilegroupAnalysis", SP, iST, F.CapMeshResults(iST), F.CapMeshResultsDyn(iST), ALLSPRINGS, F.TreatAsPileRaft, MyCode1.S(0).F_RES, DS.Stages(iST).HelicalSettings.LateralAssume)
+            ' Runs after the model is created, because it reads the slab springs for this
+            ' stage.
+            Call DeepCalculatorSimple.CalculateMobilizedSoilStressesFromSlabSpringsForFootingBase(F, iST)
+        End Sub
+
+
+    End Class
+
+
+End Module

@@ -1,0 +1,273 @@
+Partial Module MOD_PileSettlementAnalysis
+
+    Partial Public Class PileAnalysisCalculator
+
+        ''' <summary>
+        ''' Runs the pile-cap FEM for stage iST. Each pile's lateral, axial and bearing springs are
+        ''' scaled by its group factors for that stage before the pile models and cap loads go to
+        ''' PileGroupFEM. Pile lists SP, HA, Pred, PRedAxial, PRedAxialBearing, Predxx, Predyy,
+        ''' MyAxLoads and MyLoadsTrap are indexed in the same order as F.Piles.
+        ''' </summary>
+        Public Sub PerformFEMAnalysisPilegroup(ByRef F As Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, _
+                                               ByVal OptRecalcCap As Boolean, ByRef DS As DesignSection, ByRef SP As List(Of FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), _
+                                               ByRef MyAxLoads As List(Of LoadGroup), ByRef MyLoadsTrap As List(Of TrapLoadGroup), ByRef Pred() As PYred, ByRef PRedAxial() As PYred, ByRef PRedAxialBearing() As PYred, _
+                                               ByRef Predxx() As PYred, ByRef Predyy() As PYred, ByRef PYraftC As PYresponse, ByRef MySoils As List(Of Soil), _
+                                               ByRef tempFTC As FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer)
+
+            'Calculate Pile resistance and displacement for given load
+            Dim siViewLateral As New List(Of PyPile)
+            Dim RSI As Double
+            Dim Tlft As Double
+            Dim PLFT As Double
+            Dim PCSs As New General_SoilCode
+            Reset_SoilCode(PCSs)
+
+            'use temp SS codes
+            DS.Return_TempUserCode(iST, DS.Return_UserCodeIndex, PCSs)
+            RSI = DS.Return_EQx(iST, PCSs)
+            Tlft = DS.Return_EQy(iST, PCSs)
+            PLFT = DS.Return_EQz(iST, PCSs)
+
+            'mark the piles of a group as not redundant
+            Dim i As Integer
+            ' A lone pile keeps its existing IsNotRedundant flag; only piles in a group of two or
+            ' more are set.
+            If F.Piles.Count > 1 Then
+                For i = 0 To F.Piles.Count - 1
+                    F.Piles(i).MyPile.MyPile.IsNotRedundant = True
+                Next
+            End If
+
+
+            'Calculate structural performance parameters for each pile----------------
+            Dim I2 As Integer
+            Dim PCX As Double
+            Dim PCS As Point
+            For I2 = 0 To F.Piles.Count - 1
+                Call AdjustPYfactorsForLatAnalysis(Pred(I2).Pred, HA(I2), iST, SP(I2).MyPile.MyPile.GetLength)
+                Dim BB As BoringClass.Boring
+                PCX = SP(I2).MyPile.MyPile.X
+                PCS = SP(I2).MyPile.MyPile.PileSurfaceIntersect(iST, DS)
+                ' The boring is chosen at the X where the pile crosses the ground surface for this
+                ' stage, not at the pile head.
+                PCX = PCS.X
+                BB = DS.BoringAtX(PCX, iST, MySoils)
+                Dim PID As Integer = SP(I2).MyPile.MyPile.Index
+                ' Non-helical piles all take HelicalAnchors(0) when pile properties are added
+                ' below.
+                If SP(I2).MyPile.MyPile.IsHelical = False Then PID = 0
+
+                'set axial springs
+                Call SetPileAxialPYspringsForOpenSees(iST, MyAxLoads(I2), DS, SP(I2).MyPile.MyPile, HA(I2), SP(I2).MyPile.MyRes, True)
+
+                ' With a Y reduction the factor is inverted and passed in the second slot, leaving
+                ' the first at 1. For example, Pred 0.8 passes 1.25. Otherwise Pred itself goes in
+                ' the first slot.
+                If PRedAxial(I2).IsYreduction = True Then
+                    Call AdjustStressPointAxialPY(SP(I2).MyPile.MyRes.StressPoints(iST), 1, 1 / PRedAxial(I2).Pred(iST), 0)
+                Else
+                    Call AdjustStressPointAxialPY(SP(I2).MyPile.MyRes.StressPoints(iST), PRedAxial(I2).Pred(iST), 1, 0)
+                End If
+
+                'then recalculate axial capacity of the shaft at each platediplacement
+                Dim I3 As Integer
+                ' Piles without plates skip this loop, but the tip plate below is always adjusted.
+                If SP(I2).MyPile.MyRes.MyPlates Is Nothing = False Then
+                    For I3 = 0 To SP(I2).MyPile.MyRes.MyPlates.GetUpperBound(0)
+                        If PRedAxialBearing(I2).IsYreduction = True Then
+                            Call AdjustPYresponseByFactors(SP(I2).MyPile.MyRes.MyPlates(I3).MyPY(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
+                            Call AdjustPYresponseByFactors(SP(I2).MyPile.MyRes.MyPlates(I3).MyPYtension(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
+                        Else
+                            Call AdjustPYresponseByFactors(SP(I2).MyPile.MyRes.MyPlates(I3).MyPY(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
+                            Call AdjustPYresponseByFactors(SP(I2).MyPile.MyRes.MyPlates(I3).MyPYtension(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
+                        End If
+                    Next
+                End If
+                If PRedAxialBearing(I2).IsYreduction = True Then
+                    Call AdjustPYresponseByFactors(SP(I2).MyPile.MyRes.MyTipPlate.MyPY(iST), 1, 1 / PRedAxialBearing(I2).Pred(iST), 0)
+                Else
+                    Call AdjustPYresponseByFactors(SP(I2).MyPile.MyRes.MyTipPlate.MyPY(iST), PRedAxialBearing(I2).Pred(iST), 1, 0)
+                End If
+
+                Dim Pycv As New PyPile
+                Dim AnlgX As New LateralPileAnalysisAssumptions
+                Dim AnlgY As New LateralPileAnalysisAssumptions
+                HA(I2).LateralAssume.Copy(AnlgX)
+                HA(I2).LateralAssume.Copy(AnlgY)
+                ' Group factors are blended linearly between the x and y directions every 90
+                ' degrees of plan angle. At 45 degrees Prx is 0.5, so both get the mean of xx and
+                ' yy. At 90 they are fully swapped, and at 180 they are back to the originals. The
+                ' sign of the angle is dropped.
+                If SP(I2).MyPile.AnglePlan <> 0 Then
+                    Dim XX As New List(Of Double)
+                    Dim YY As New List(Of Double)
+                    Dim ANG As Double = Math.Abs(SP(I2).MyPile.AnglePlan)
+                    If ANG <= 90 Then
+                        Dim Prx As Double = ANG / 90
+                        Dim II As Integer
+                        ' Predxx and Predyy must have equal counts, one entry per stage.
+                        For II = 0 To Predxx(I2).Pred.Count - 1
+                            XX.Add(Predxx(I2).Pred(II) + Prx * (Predyy(I2).Pred(II) - Predxx(I2).Pred(II)))
+                            YY.Add(Predyy(I2).Pred(II) + Prx * (Predxx(I2).Pred(II) - Predyy(I2).Pred(II)))
+                        Next
+                    ElseIf ANG <= 180 Then
+                        Dim Prx As Double = (ANG - 90) / 90
+                        Dim II As Integer
+                        For II = 0 To Predxx(I2).Pred.Count - 1
+                            XX.Add(Predyy(I2).Pred(II) + Prx * (Predxx(I2).Pred(II) - Predyy(I2).Pred(II)))
+                            YY.Add(Predxx(I2).Pred(II) + Prx * (Predyy(I2).Pred(II) - Predxx(I2).Pred(II)))
+                        Next
+                    ElseIf ANG <= 270 Then
+                        Dim Prx As Double = (ANG - 180) / 90
+                        Dim II As Integer
+                        For II = 0 To Predxx(I2).Pred.Count - 1
+                            XX.Add(Predxx(I2).Pred(II) + Prx * (Predyy(I2).Pred(II) - Predxx(I2).Pred(II)))
+                            YY.Add(Predyy(I2).Pred(II) + Prx * (Predxx(I2).Pred(II) - Predyy(I2).Pred(II)))
+                        Next
+                    ElseIf ANG <= 360 Then
+                        Dim Prx As Double = (ANG - 270) / 90
+                        Dim II As Integer
+                        For II = 0 To Predxx(I2).Pred.Count - 1
+                            XX.Add(Predyy(I2).Pred(II) + Prx * (Predxx(I2).Pred(II) - Predyy(I2).Pred(II)))
+                            YY.Add(Predxx(I2).Pred(II) + Prx * (Predyy(I2).Pred(II) - Predxx(I2).Pred(II)))
+                        Next
+                    End If
+                    Call AdjustPYfactorsForLatAnalysisXY(XX, AnlgX, iST, SP(I2).MyPile.MyPile.GetLength)
+                    Call AdjustPYfactorsForLatAnalysisXY(YY, AnlgY, iST, SP(I2).MyPile.MyPile.GetLength)
+                    Pycv.inputGeneral(AnlgX, AnlgY, 0)
+                Else
+                    Call AdjustPYfactorsForLatAnalysisXY(Predxx(I2).Pred, AnlgX, iST, SP(I2).MyPile.MyPile.GetLength)
+                    Call AdjustPYfactorsForLatAnalysisXY(Predyy(I2).Pred, AnlgY, iST, SP(I2).MyPile.MyPile.GetLength)
+                    Pycv.inputGeneral(AnlgX, AnlgY, 0)
+                End If
+                Dim WT As Double = Water_EL(iST, PCX, DS, 0)
+                Pycv.addWaterTable(WT, DS.Water.g)
+                Dim I4 As Integer
+                ' Boring layers are 1-based. The last layer is given a bottom of -100000 so soil
+                ' continues below any pile tip.
+                For I4 = 1 To BB.Nlayers
+                    Dim LLTop As Single = BB.EL(I4)
+                    Dim LLBot As Single
+                    If I4 = BB.Nlayers Then
+                        LLBot = -100000
+                    Else
+                        LLBot = BB.EL(I4 + 1)
+                    End If
+                    Pycv.addSoilLayer(MySoils(BB.MyLayers(I4).LayerIndx), LLTop, LLBot)
+                Next I4
+                If HA(I2).LateralAssume.IgnoreGeorgiadisCorrect = False Then
+                    Pycv.ImplementGeorgiadisCorrection(BB.EL(1))
+                End If
+                Pycv.addPileProperties(HelicalAnchors(PID), SP(I2).MyPile.MyPile, SP(I2).MyPile.MyRes)
+                Pycv.addPointLoads(MyAxLoads(I2), iST)
+                Pycv.addPointDynamicLoads(MyAxLoads(I2), iST)
+                Pycv.addPrestress(F.Piles(I2).MyPile.MyPile.IsPrestressed(iST), F.Piles(I2).MyPile.MyPile.Prestress(iST), F.Piles(I2).MyPile.MyPile.Lfree)
+                Pycv.addTrapezoidLoads(MyLoadsTrap(I2), iST)
+
+                Pycv.Xinit = SP(I2).MyPile.MyPile.X
+                Pycv.Yinit = SP(I2).MyPile.MyPile.Y
+                Pycv.Zinit = SP(I2).MyPile.MyPile.Z
+                Pycv.Xf = SP(I2).MyPile.MyPile.X
+                Pycv.Yf = SP(I2).MyPile.MyPile.Y
+                ' X and Y are unchanged, so the pile is modelled vertical. The tip lies the last
+                ' Li entry's Lf below the head.
+                Pycv.Zf = SP(I2).MyPile.MyPile.Z - SP(I2).MyPile.MyPile.Li(SP(I2).MyPile.MyPile.Li.Count - 1).Lf
+                siViewLateral.Add(Pycv)
+            Next
+
+
+            ' One factor per stage is appended on each call, so these lists follow the order in
+            ' which stages are analysed.
+            Dim iGrp As Integer
+            For iGrp = 0 To F.Piles.Count - 1
+                F.Piles(iGrp).MyPile.MyRes.Px_Group.Pred.Add(Predxx(iGrp).Pred(iST))
+                F.Piles(iGrp).MyPile.MyRes.Py_Group.Pred.Add(Predyy(iGrp).Pred(iST))
+                F.Piles(iGrp).MyPile.MyRes.Pz_Group.Pred.Add(PRedAxial(iGrp).Pred(iST))
+                F.Piles(iGrp).MyPile.MyRes.Pz_Bearing_Group.Pred.Add(PRedAxialBearing(iGrp).Pred(iST))
+            Next
+
+
+            'Pile Group Analysis-----------------------------
+            Dim P As New PileGroupFEM
+            Dim PDistX As New List(Of Single)
+            Dim PDistY As New List(Of Single)
+            Dim i5 As Integer
+            For i5 = 0 To F.Piles.Count - 1
+                PDistX.Add(F.Piles(i5).MyPile.X)
+                PDistY.Add(F.Piles(i5).MyPile.Y)
+            Next
+            Dim ECF As Double
+            If GeneralInfo.UnitSystem = UnitType.English Then
+                ECF = 1 / GeneralInfo.ConvDX ^ 2
+            Else
+                ECF = GeneralInfo.ConvE
+            End If
+            ' Uses the larger of the two load factors from the first code set. When AASHTO
+            ' definitions exist, their live and dead maxima replace them.
+            Dim Pfs As Double = Math.Max(PCSs.S(0).F_LV, PCSs.S(0).F_LP)
+            If PCSs.HasAASHTOdefs = True Then
+                Pfs = Math.Max(PCSs.S(0).FS_LiveLoad.ValMax, PCSs.S(0).FS_DeadLoad.ValMax)
+            End If
+            ' Loads are recomputed for every stage before the cap loads are read.
+            If F.LoadingMode = LoadingModeType.DetermineFromLoads Then
+                For Each LL In F.MyLoads
+                    LL.CalculateAllLoadsAllStages(DS)
+                Next
+            End If
+
+            ' The value 1 is the default for each direction factor if GetPositiveLoadingDirections
+            ' leaves it unchanged.
+            Dim SFQ As Double = 1
+            Dim SFX As Double = 1
+            Dim SFY As Double = 1
+            Call F.GetPositiveLoadingDirections(iST, DS, SFY, SFQ, SFX)
+            Call PassPointLoadsToPileCapGroup(F, iST, P, Pfs)
+            Call PassAreaLoadsToPileCapGroup(F, iST, P, PCSs, DS, SFY)
+            Call PassLineLoadsToPileCapGroup(F, iST, P, PCSs, SFQ, SFX, SFY)
+            If F.UseSideWalls = True Then
+                Call PassSideWallLoadsToPileCapGroup(F, iST, DS, P, DS.Stages(iST).WaveSettings.FootingIncludeUplift)
+            End If
+            ' Earthquake loads are added only when at least one of the three stage coefficients is
+            ' nonzero.
+            If RSI <> 0 Or Tlft <> 0 Or PLFT <> 0 Then
+                Call PassearthquakeLoadsToPileCapGroup(F, P, RSI, Tlft, PLFT)
+            End If
+
+            Dim PTSX() As Double
+            Dim PTSY() As Double
+            Call F.GeneratePathPTS(PTSX, PTSY, True, False)
+            Dim popPathX As New List(Of MeshNodeGMSH)
+            Dim I6 As Integer
+            ' The outline points are stored in reverse order. The same list feeds both
+            ' DefineSlabandPiles and AddSlabPostProcessing, so both see the same ordering.
+            For I6 = 0 To PTSX.GetUpperBound(0)
+                popPathX.Add(New MeshNodeGMSH(0, PTSX(PTSX.GetUpperBound(0) - I6), PTSY(PTSX.GetUpperBound(0) - I6), 0))
+            Next
+
+            Dim GMSHdir As String = GMSHdirectory
+
+            'define slab and piles
+            P.slab.FEMslab = True
+            ' The concrete modulus is multiplied by ECF. In English units this is 1/ConvDX^2;
+            ' otherwise it is ConvE.
+            P.DefineSlabandPiles(GMSHdir, popPathX, F.T, (ECF * Concrete(F.ConcMatIndex).E), Concrete(F.ConcMatIndex).v, Concrete(F.ConcMatIndex).g, siViewLateral, PDistX, PDistY, F.IgnorePileCapWeight, F.x, F.y, F.z, F.THETA)
+            ' Soil for the mesh comes from the boring at the footing's X, not from each pile's
+            ' boring.
+            P.defineSoilMedium(DS.BoringAtX(F.x, iST, MySoils), DS.ProjectInfo, MySoils, F)
+            'assign boring based on the middle section
+            P.slab.treatasraft = F.TreatAsPileRaft
+            'mesh
+
+            Call P.GenerateMesh(GMSHdir)
+            Call P.AddSlabPostProcessing(F, popPathX, iST)
+            Call P.AddSoilPostProcessing(F.soilMeshResults, iST)
+
+            'record tcl model
+            Dim OPENdirTemp As String = OpenSeesDIR
+            ' The resistance factor comes from the first code set, S(0).
+            Call P.recordTclModel(OPENdirTemp, "PilegroupAnalysis", SP, iST, F.CapMeshResults(iST), F.soilMeshResults(iST), F.TreatAsPileRaft, PCSs.S(0).F_RES, DS.Stages(iST).HelicalSettings.LateralAssume)
+
+        End Sub
+
+    End Class
+End Module

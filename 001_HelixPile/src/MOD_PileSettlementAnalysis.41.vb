@@ -1,0 +1,415 @@
+Partial Module MOD_PileSettlementAnalysis
+
+
+#Region "CLASSES"
+
+
+    Partial Public Class PileAnalysisCalculator
+
+        Public Sub CalculatePXPYlateralInteractionFactors(ByRef F As MOD_Footings.Footing, ByRef PRED_XX() As MOD_PYred.PYred, ByRef PRED_YY() As MOD_PYred.PYred, ByRef PRED() As MOD_PYred.PYred, _
+                                                              ByRef nStages As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef DS As MOD_DesignSection.DesignSection)
+            ' PRED is filled for every pile whatever the mode, since mode 0 needs it. The caller
+            ' sizes PRED, PRED_XX and PRED_YY to the pile count, because they are not resized
+            ' here.
+            For i = 0 To F.Piles.Count - 1
+                PRED(i) = New MOD_PYred.PYred
+                PRED(i).Pred = GenerateLateralInteractionListForPilesAllStages(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo)
+
+            Next
+            ' -1 applies no reduction. 1 uses the user's PX and PY for every stage. 2 uses the
+            ' axis factors as computed. 0 also corrects them for the load angle. Any other value
+            ' leaves PRED_XX and PRED_YY untouched.
+            Select Case F.LateralGroupMode
+                Case -1
+                    For i = 0 To F.Piles.Count - 1
+                        PRED_XX(i) = New MOD_PYred.PYred
+                        PRED_YY(i) = New MOD_PYred.PYred
+                        PRED_XX(i).Pred = ReturnListOfValues(nStages, 1.0)
+                        PRED_YY(i).Pred = ReturnListOfValues(nStages, 1.0)
+                    Next
+                Case 0
+                    For i = 0 To F.Piles.Count - 1
+                        PRED_XX(i) = New MOD_PYred.PYred
+                        PRED_YY(i) = New MOD_PYred.PYred
+                        PRED_XX(i).Pred = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo, 0)
+                        PRED_YY(i).Pred = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo, Math.PI / 2)
+                    Next
+
+                    ' Runs after both axis lists are built because it overwrites their entries in
+                    ' place. It also reads PRED, which was filled in the first loop.
+                    AdjustPileCapXXYYinteractionForTrueAngle(F, PRED, PRED_XX, PRED_YY)
+                Case 2
+                    For i = 0 To F.Piles.Count - 1
+                        PRED_XX(i) = New MOD_PYred.PYred
+                        PRED_YY(i) = New MOD_PYred.PYred
+                        PRED_XX(i).Pred = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo, 0)
+                        PRED_YY(i).Pred = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo, Math.PI / 2)
+                    Next
+
+                Case 1
+                    For i = 0 To F.Piles.Count - 1
+                        PRED_XX(i) = New MOD_PYred.PYred
+                        PRED_YY(i) = New MOD_PYred.PYred
+                        PRED_XX(i).Pred = ReturnListOfValues(nStages, F.Piles(i).UserPY.PX)
+                        PRED_YY(i).Pred = ReturnListOfValues(nStages, F.Piles(i).UserPY.PY)
+                    Next
+                Case Else
+            End Select
+        End Sub
+        Public Sub CalculatePZaxialInteractiorFactors(ByRef F As MOD_Footings.Footing, ByRef PredAxl() As MOD_PYred.PYred, ByRef PredAxlBearing() As MOD_PYred.PYred, ByRef nStages As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of MODsoils.Soil))
+            ' The ByRef arrays are replaced, so any arrays the caller passed in are discarded.
+            ReDim PredAxl(F.Piles.Count - 1)
+            ReDim PredAxlBearing(F.Piles.Count - 1)
+            For i = 0 To F.Piles.Count - 1
+                PredAxl(i) = New MOD_PYred.PYred
+                PredAxl(i).Pred = GenerateAxialInteractionListForFootingPilesAllStages(F, nStages, DS.ProjectInfo, i, DS, Soils)
+                PredAxlBearing(i) = New MOD_PYred.PYred
+                PredAxlBearing(i).Pred = GenerateBearingInteractionListForFootingPilesAllStages(F, nStages, DS.ProjectInfo, i, DS, Soils)
+                ' Only mode 2 marks the factors as Y reductions. Other modes leave the flag as
+                ' created.
+                Select Case F.VerticalGroupMode
+                    Case 2
+                        PredAxl(i).IsYreduction = True
+                        PredAxlBearing(i).IsYreduction = True
+                End Select
+            Next
+
+        End Sub
+
+        ''' <summary>
+        ''' Mirrors the PileGroupFEM overload below, so edits to one need copying to the other.
+        ''' </summary>
+        Public Sub PassPointLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef P As MOD_PyPileGroup.Pilegroup, ByRef FS_LL As Double)
+            ' Mode 0 applies the footing resultant at the origin, scaled by FS_LL. Mode 1 applies
+            ' each load group at its own X and Y with zero torsion, plus its dynamic-excitation
+            ' line loads. Mode 2 is unscaled: it applies the resultant plus every line load.
+            Select Case F.LoadingMode
+                Case 0
+                    Dim FX = F.Vx(iST) * FS_LL
+                    Dim FY = F.Vy(iST) * FS_LL
+                    ' The axial sign is flipped before the load reaches the slab, here and in
+                    ' every other branch.
+                    Dim FZ = -F.P(iST) * FS_LL
+                    Dim MX = F.Mx(iST) * FS_LL
+                    Dim MY = F.Myy(iST) * FS_LL
+                    Dim MZ = F.Torsion(iST) * FS_LL
+                    P.slab.addSlabPointLoad(FX, FY, FZ, MY, MX, MZ, 0, 0)
+                Case 1
+                    Dim axialLoad As Double
+                    Dim FyyLoad As Double
+                    Dim FxxLoad As Double
+                    Dim MxxLoad As Double
+                    Dim MyyLoad As Double
+
+                    Dim TorstionLoad = 0.0
+                    For i = 0 To F.MyLoads.Count - 1
+                        axialLoad = -F.MyLoads(i).ReturnCriticalLoadAxial(iST)
+                        FyyLoad = F.MyLoads(i).ReturnCriticalLoadHorizontalyy(iST)
+                        FxxLoad = F.MyLoads(i).ReturnCriticalLoadHorizontalxx(iST)
+                        MxxLoad = F.MyLoads(i).TotalLoadMx(iST)
+                        MyyLoad = F.MyLoads(i).TotalLoadMy(iST)
+                        P.slab.addSlabPointLoad(FxxLoad, FyyLoad, axialLoad, MyyLoad, MxxLoad, TorstionLoad, F.MyLoads(i).X, F.MyLoads(i).Y)
+
+
+                        ' Only dynamic-excitation entries are added here, each passed with its
+                        ' excitation multiplier id.
+                        For ip = 0 To F.MyLoads(i).MyLoads.Count - 1 'add line pointloads lifted to footing level
+                            If F.MyLoads(i).MyLoads(ip).isDynamicExcitation Then
+                                FxxLoad = F.MyLoads(i).MyLoads(ip).FX(iST)
+                                FyyLoad = F.MyLoads(i).MyLoads(ip).FY(iST)
+                                axialLoad = -F.MyLoads(i).MyLoads(ip).FZ(iST)
+                                MxxLoad = F.MyLoads(i).MyLoads(ip).Mx(iST)
+                                MyyLoad = F.MyLoads(i).MyLoads(ip).My(iST)
+                                P.slab.addSlabPointLoad(FxxLoad, FyyLoad, axialLoad, MxxLoad, MyyLoad, TorstionLoad, F.MyLoads(i).X, F.MyLoads(i).Y, F.MyLoads(i).MyLoads(ip).isDynamicExcitation, F.MyLoads(i).MyLoads(ip).excitationMultiplierId)
+                            End If
+                        Next
+                    Next
+                Case 2
+                    Dim FX = F.Vx(iST)
+                    Dim FY = F.Vy(iST)
+                    Dim FZ = -F.P(iST)
+                    Dim MX = F.Mx(iST)
+                    Dim MY = F.Myy(iST)
+                    Dim MZ = F.Torsion(iST)
+                    P.slab.addSlabPointLoad(FX, FY, FZ, MX, MY, MZ, 0, 0)
+                    For i = 0 To F.MyLoads.Count - 1
+                        For ip = 0 To F.MyLoads(i).MyLoads.Count - 1
+                            FX = F.MyLoads(i).MyLoads(ip).FX(iST)
+                            FY = F.MyLoads(i).MyLoads(ip).FY(iST)
+                            FZ = -F.MyLoads(i).MyLoads(ip).FZ(iST)
+                            MX = F.MyLoads(i).MyLoads(ip).Mx(iST)
+                            MY = F.MyLoads(i).MyLoads(ip).My(iST)
+                            P.slab.addSlabPointLoad(FX, FY, FZ, MX, MY, MZ, F.MyLoads(i).X, F.MyLoads(i).Y, F.MyLoads(i).MyLoads(ip).isDynamicExcitation, F.MyLoads(i).MyLoads(ip).excitationMultiplierId)
+                        Next
+                    Next
+            End Select
+        End Sub
+        Public Sub PassPointLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef P As PileGroupFEM, ByRef FS_LL As Double)
+            Select Case F.LoadingMode
+                Case 0
+                    Dim FX = F.Vx(iST) * FS_LL
+                    Dim FY = F.Vy(iST) * FS_LL
+                    Dim FZ = -F.P(iST) * FS_LL
+                    Dim MX = F.Mx(iST) * FS_LL
+                    Dim MY = F.Myy(iST) * FS_LL
+                    Dim MZ = F.Torsion(iST) * FS_LL
+                    P.slab.addSlabPointLoad(FX, FY, FZ, MY, MX, MZ, 0, 0)
+                Case 1
+                    Dim axialLoad As Double
+                    Dim FyyLoad As Double
+                    Dim FxxLoad As Double
+                    Dim MxxLoad As Double
+                    Dim MyyLoad As Double
+
+                    Dim TorstionLoad = 0.0
+                    For i = 0 To F.MyLoads.Count - 1
+                        axialLoad = -F.MyLoads(i).ReturnCriticalLoadAxial(iST)
+                        FyyLoad = F.MyLoads(i).ReturnCriticalLoadHorizontalyy(iST)
+                        FxxLoad = F.MyLoads(i).ReturnCriticalLoadHorizontalxx(iST)
+                        MxxLoad = F.MyLoads(i).TotalLoadMx(iST)
+                        MyyLoad = F.MyLoads(i).TotalLoadMy(iST)
+                        P.slab.addSlabPointLoad(FxxLoad, FyyLoad, axialLoad, MyyLoad, MxxLoad, TorstionLoad, F.MyLoads(i).X, F.MyLoads(i).Y)
+
+
+                        For ip = 0 To F.MyLoads(i).MyLoads.Count - 1 'add line pointloads lifted to footing level
+                            If F.MyLoads(i).MyLoads(ip).isDynamicExcitation Then
+                                FxxLoad = F.MyLoads(i).MyLoads(ip).FX(iST)
+                                FyyLoad = F.MyLoads(i).MyLoads(ip).FY(iST)
+                                axialLoad = -F.MyLoads(i).MyLoads(ip).FZ(iST)
+                                MxxLoad = F.MyLoads(i).MyLoads(ip).Mx(iST)
+                                MyyLoad = F.MyLoads(i).MyLoads(ip).My(iST)
+                                P.slab.addSlabPointLoad(FxxLoad, FyyLoad, axialLoad, MxxLoad, MyyLoad, TorstionLoad, F.MyLoads(i).X, F.MyLoads(i).Y, F.MyLoads(i).MyLoads(ip).isDynamicExcitation, F.MyLoads(i).MyLoads(ip).excitationMultiplierId)
+                            End If
+                        Next
+                    Next
+                Case 2
+                    Dim FX = F.Vx(iST)
+                    Dim FY = F.Vy(iST)
+                    Dim FZ = -F.P(iST)
+                    Dim MX = F.Mx(iST)
+                    Dim MY = F.Myy(iST)
+                    Dim MZ = F.Torsion(iST)
+                    P.slab.addSlabPointLoad(FX, FY, FZ, MX, MY, MZ, 0, 0)
+                    For i = 0 To F.MyLoads.Count - 1
+                        For ip = 0 To F.MyLoads(i).MyLoads.Count - 1
+                            FX = F.MyLoads(i).MyLoads(ip).FX(iST)
+                            FY = F.MyLoads(i).MyLoads(ip).FY(iST)
+                            FZ = -F.MyLoads(i).MyLoads(ip).FZ(iST)
+                            MX = F.MyLoads(i).MyLoads(ip).Mx(iST)
+                            MY = F.MyLoads(i).MyLoads(ip).My(iST)
+                            P.slab.addSlabPointLoad(FX, FY, FZ, MX, MY, MZ, F.MyLoads(i).X, F.MyLoads(i).Y, F.MyLoads(i).MyLoads(ip).isDynamicExcitation, F.MyLoads(i).MyLoads(ip).excitationMultiplierId)
+                        Next
+                    Next
+            End Select
+        End Sub
+
+        ''' <summary>
+        ''' P is late bound, so a missing slab member fails only at run time.
+        ''' </summary>
+        Public Sub PassearthquakeLoadsToPileCapGroup(F As MOD_Footings.Footing, ByRef P As Object, ax As Double, ay As Double, az As Double)
+
+            P.slab.includeEarthquakeExcitation = True
+            P.slab.ax = ax
+            P.slab.ay = ay
+            P.slab.az = az
+        End Sub
+
+
+        Public Sub PassSideWallSoilPointLoadsPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef P As Object)
+            Dim PLIST As New List(Of SlabPointLoad)
+
+            ' The stage is clamped to the last IsActive entry, so a later stage uses the final
+            ' footing state.
+            Dim IST = Math.Min(iST1, F.IsActive.GetUpperBound(0))
+
+            PLIST = MOD_DeepCalculator.DeepCalculatorSimple.GenerateSoilSlabSpringAtRestPointLoadFooting(IST, F)
+            ' When the list is Nothing or empty, the slab is left unchanged.
+            If PLIST Is Nothing Then Return
+            If PLIST.Count = 0 Then Return
+
+            P.slab.slabpointloadS.AddRange(PLIST)
+        End Sub
+        Public Sub PassSideWallSoilspringsPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef IST1 As Integer, ByRef SL As List(Of MODsoils.Soil), ByRef P As Object, ByRef nST As Integer)
+
+            Dim IST = Math.Min(IST1, F.IsActive.GetUpperBound(0))
+
+            Dim SPLIST1 As New List(Of slabSpring)
+
+            SPLIST1 = MOD_DeepCalculator.DeepCalculatorSimple.GenerateSoilSlabSpringForFootingSideWalls(IST, F, SL, nST)
+            If SPLIST1 Is Nothing = True Then Return
+            If SPLIST1.Count = 0 Then Return
+
+            ' The same springs go to the footing and to the slab. RunTimeSidewallSprings is only
+            ' appended to here, so each call adds to it.
+            F.RunTimeSidewallSprings.AddRange(SPLIST1)
+            P.slab.Springs.AddRange(SPLIST1)
+        End Sub
+
+
+        Public Sub PlaceAxialLoadFromMobilizedAxial(ByRef F As MOD_Footings.Footing)
+            For Each PI In F.Piles
+                PlaceAxialLoadFromMobilizedAxial(PI.MyPile.MyRes)
+            Next
+        End Sub
+        Public Sub PlaceAxialLoadFromMobilizedAxial(ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+            Dim N = RES.IsActive.GetUpperBound(0)
+            ' ReDim Preserve keeps the earlier values while matching both arrays to the stage
+            ' count.
+            ReDim Preserve RES.Fx(N), RES.FxTension(N)
+            For i = 0 To N
+                ' Compression goes to Fx and tension, kept negative, to FxTension, so at most one
+                ' of them is nonzero per stage. Paxial -120 gives Fx 0 and FxTension -120.
+                If RES.StressPoints(i).PYpileRES(0).Paxial >= 0 Then
+                    RES.Fx(i) = RES.StressPoints(i).PYpileRES(0).Paxial
+                    RES.FxTension(i) = 0.0
+                Else
+                    RES.Fx(i) = 0.0
+                    RES.FxTension(i) = RES.StressPoints(i).PYpileRES(0).Paxial
+                End If
+            Next
+        End Sub
+
+        Public Function ReturnListOfValues(ByRef nST As Integer, ByRef val As Double) As List(Of Double)
+            Dim MyList As New List(Of Double)
+            ' The upper bound is inclusive, so nST = 3 gives four entries, one for each stage 0 to
+            ' 3.
+            For i = 0 To nST
+                MyList.Add(val)
+            Next
+            Return MyList
+        End Function
+
+        Public Function GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef AngleRAD As Double) As List(Of Double)
+            Dim MyList As New List(Of Double)
+            ' The bound is inclusive, so the list has nStages + 1 entries, matching
+            ' ReturnListOfValues.
+            For N1 = 0 To nStages
+                Dim MY = GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(F, N1, iPile, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI, AngleRAD)
+                MyList.Add(MY)
+            Next
+            Return MyList
+        End Function
+        Public Function GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef AngleRAD As Double) As Double
+            Dim N1 = MyN1
+            ' Stages past the end of IsActive reuse the last entry. An inactive stage gets 1.0,
+            ' meaning no reduction.
+            N1 = Math.Min(N1, F.IsActive.GetUpperBound(0))
+            If F.IsActive(N1) = False Then
+                Return 1.0
+            End If
+
+            ' The stage only decides whether the pile is active. Every active stage gets the same
+            ' factor.
+            Dim PyRed = (New MOD_FootingCalculator.FootingCalculator).CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, AngleRAD, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI)
+
+            Return PyRed
+        End Function
+        ''' <summary>
+        ''' Projects each pile's true-angle reduction onto the X and Y axes, using the direction of
+        ''' that stage's resultant horizontal load. Example: Pred 0.8 with the load at 30 degrees
+        ''' gives XX = 0.8 × cos30 = 0.69 and YY = 0.8 × sin30 = 0.40.
+        ''' </summary>
+        Public Sub AdjustPileCapXXYYinteractionForTrueAngle(ByRef F As MOD_Footings.Footing, ByRef PRred() As MOD_PYred.PYred, ByRef PRred_XX() As MOD_PYred.PYred, ByRef PRred_YY() As MOD_PYred.PYred)
+            Dim N = F.IsActive.GetUpperBound(0)
+            Dim Theta(N), Vtot(N) As Double
+
+            For i = 0 To N
+                If F.IsActive(i) = True Then
+                    Dim FXX = F.GetLoadX(i, False)
+                    Dim FYY = F.GetLoadY(i, False)
+
+                    Vtot(i) = Math.Sqrt(FXX ^ 2 + FYY ^ 2)
+
+                    ' A zero resultant has no direction. FXX is set to 1 so the angle comes out as
+                    ' zero, and Vtot stays zero so the stage is skipped below and keeps its
+                    ' axis-computed factors.
+                    If FXX = 0 And FYY = 0 Then
+                        FXX = 1
+                        Vtot(i) = 0
+                    End If
+                    Theta(i) = FindAnglefromX(FXX, FYY, 0, 0)
+                End If
+            Next
+
+            If PRred Is Nothing Then Exit Sub
+
+            ' Stage indices from Pred are used in Vtot and Theta, so each Pred list must have no
+            ' more entries than IsActive. Inactive stages also have Vtot 0 and are skipped.
+            For ip = 0 To PRred.GetUpperBound(0)
+                For ist = 0 To PRred(ip).Pred.Count - 1
+                    If Vtot(ist) > 0 Then
+
+                        Dim PredXX = PRred(ip).Pred(ist) * Math.Cos(Theta(ist))
+                        Dim PredYY = PRred(ip).Pred(ist) * Math.Sin(Theta(ist))
+
+
+                        ' The 0.1 floor stops a factor from vanishing on the axis at right angles
+                        ' to the load. At 90 degrees cos gives 0, which becomes 0.1.
+                        PRred_XX(ip).Pred(ist) = Math.Max(Math.Abs(PredXX), 0.1)
+                        PRred_YY(ip).Pred(ist) = Math.Max(Math.Abs(PredYY), 0.1)
+                    End If
+                Next
+            Next
+        End Sub
+
+        Public Sub CalculatePileCapsAndChecksAllStages(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseProfiles As Boolean, OptPassCriticalToRES As Boolean)
+            Dim PAC As New MOD_PileSettlementAnalysis.PileAnalysisCalculator
+            Dim N1 = DS.GetNumberOfStages
+            ' Counts from 1 over a zero-based list. Section types 3 and 4 get their concrete
+            ' parameters for the design code before any pile check uses them.
+            For i = 1 To NonHelicalSections.Count
+                If NonHelicalSections(i - 1).SectionType = 3 Or NonHelicalSections(i - 1).SectionType = 4 Then NonHelicalSections(i - 1).ParametrizationConcreteDetailedSection(DS.ConcCodeIndex)
+            Next
+
+            For i = 0 To F.Piles.Count - 1
+                Dim MyLoads As New MOD_LoadGroup.LoadGroup
+
+
+                Dim helicalAnalSettinglist = PAC.SetPileGroupHelicalAssumptionsListForFTpile(F.Piles(i), F, DS, UseProfiles)
+                ' One load is created covering stages 0 to N1, so StressPoints needs at least N1 +
+                ' 1 entries.
+                MyLoads.AddLoad(N1)
+                MyLoads.ResizeResults(DS)
+                For ist = 0 To N1
+                    ' The load is the axial force mobilized in the group analysis, taken from the
+                    ' first result of each stress point.
+                    MyLoads.MyLoads(0).VAL(ist).FZ = F.Piles(i).MyPile.MyRes.StressPoints(ist).PYpileRES(0).Paxial
+                    If MyLoads.MyLoads(0).FZ(ist) >= 0 Then
+                        F.Piles(i).MyPile.MyRes.Fx(ist) = MyLoads.MyLoads(0).FZ(ist)
+                        MyLoads.TotalLoadZcomp(ist) = MyLoads.MyLoads(0).FZ(ist)
+                    Else
+                        F.Piles(i).MyPile.MyRes.Fx(ist) = 0
+                        F.Piles(i).MyPile.MyRes.FxTension(ist) = MyLoads.MyLoads(0).FZ(ist)
+                        MyLoads.TotalLoadZtension(ist) = MyLoads.MyLoads(0).FZ(ist)
+                    End If
+                Next
+                ' Loads are recombined only when the soil code is off.
+                If DS.Stages(0).SoilCode_Use = False Then MyLoads.CalculateAllLoadsAllStages(DS)
+
+                For ist = 0 To N1
+                    ' Reset so that a check result from a previous run cannot carry over.
+                    F.Piles(i).MyPile.MyRes.StressCheckSTR(ist) = 0
+                    PAC.CalculateStructuralCapacityWithCodesStressPoints(ist, F.Piles(i).MyPile.MyPile, DS, ModMain.HelicalAnchors, F.Piles(i).MyPile.MyRes.StressPoints(ist), helicalAnalSettinglist(ist), F.Piles(i).MyPile.MyRes, MyLoads, False, OptPassCriticalToRES)
+                    ' When the check returns a zero tension capacity, the separate axial capacity
+                    ' calculation is used instead.
+                    If F.Piles(i).MyPile.MyRes.PallSTRtension(ist) = 0 Then PAC.SetAxialStructuralCapacity(DS, F.Piles(i).MyPile.MyPile, helicalAnalSettinglist(ist), ist, HelicalAnchors, F.Piles(i).MyPile.MyRes.MyXML(ist), F.Piles(i).MyPile.MyRes)
+                    F.Piles(i).MyPile.MyRes.DetermineCriticalStructuralCheck(ist)
+                Next
+                ' Runs only after every stage has been checked, because the ratios and critical
+                ' loads span all stages.
+                PAC.CalculateRatiosAndPassLoads(MyLoads, F.Piles(i).MyPile.MyRes.MyXML, DS, True, F.Piles(i).MyPile.MyPile, F.Piles(i).MyPile.MyRes, helicalAnalSettinglist, F.Piles(i).MyPile.myLoadsTrap)
+                PAC.SetStressRatios_PYresponseList(DS, F.Piles(i).MyPile.MyRes, MyLoads)
+                F.Piles(i).MyPile.MyRes.DetermineCriticalLoadsAndStages()
+
+            Next
+
+        End Sub
+
+
+    End Class
+
+
+#End Region
+
+
+End Module

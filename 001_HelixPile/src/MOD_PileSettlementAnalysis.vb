@@ -1,0 +1,428 @@
+Partial Module MOD_PileSettlementAnalysis
+    ''' <summary>
+    ''' When False, the lateral runs and the second ratio pass are skipped, but downdrag and wave
+    ''' loads are still generated for each active stage.
+    ''' </summary>
+    Public EnableLateralPileAnalysis As Boolean = True
+    Public Function StressPointDistanceFromStart(ByRef i As Integer, ByRef SP As MOD_HelicalPileResults.StressPoint) As Double
+        Return Math.Sqrt((SP.X(0) - SP.X(i)) ^ 2 + (SP.Z(0) - SP.Z(i)) ^ 2 + (SP.Y(0) - SP.Y(i)) ^ 2)
+    End Function
+    ''' <summary>
+    ''' Distance is measured from the pile's own X, Y, Z, not from stress point 0.
+    ''' </summary>
+    Public Function StressPointDistanceFromPileStart(ByRef HP As MOD_Helical.Helical_Pile, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef i As Integer) As Double
+        Return Math.Sqrt((HP.X - STRP.X(i)) ^ 2 + (HP.Z - STRP.Z(i)) ^ 2 + (HP.Y - STRP.Y(i)) ^ 2)
+    End Function
+    Public Function StressPointDistanceFromNodes(ByRef i1 As Integer, ByRef i2 As Integer, ByRef SP As MOD_HelicalPileResults.StressPoint) As Double
+        Return Math.Sqrt((SP.X(i1) - SP.X(i2)) ^ 2 + (SP.Z(i1) - SP.Z(i2)) ^ 2 + (SP.Y(i1) - SP.Y(i2)) ^ 2)
+    End Function
+    Public Function StressPointDistanceToHelicalPlate(ByRef i1 As Integer, ByRef P As MOD_Helical.HelicPlateResults, ByRef SP As MOD_HelicalPileResults.StressPoint) As Double
+        Return Math.Sqrt((SP.X(i1) - P.X) ^ 2 + (SP.Z(i1) - P.Z) ^ 2 + (SP.Y(i1) - P.Y) ^ 2)
+    End Function
+    Public Function StressPointDistanceToHelicalPlate(ByRef i1 As Integer, ByRef P As MOD_Helical.HelicPlatePositioned, ByRef SP As MOD_HelicalPileResults.StressPoint) As Double
+        Return Math.Sqrt((SP.X(i1) - P.X) ^ 2 + (SP.Z(i1) - P.Z) ^ 2 + (SP.Y(i1) - P.Y) ^ 2)
+    End Function
+#Region "MASTER_STACK"
+
+#Region "AXIAL RESISTANCE"
+    Partial Class PileAnalysisCalculator
+        Public IsCalculated As Boolean
+        Public MPLwithConc() As Double
+        Public MPLwithoutConcrete() As Double
+        Public MPLwithConcHELICAL() As Double
+        Public MPLwithoutConcreteHELICAL() As Double
+        Public Const Type_Steel_ZincCoated As Integer = 0, Type_Steel_Bare As Integer = 1, Type_Steel_PowderCoated As Integer = 2
+        Public Shared IgnoreGlobalCapacityRecalc As Boolean = False
+        Public Sub Analyze(ByRef P3 As MOD_3D_Project.Project3D_Deep,
+                           ByRef MySoils As List(Of MODsoils.Soil),
+                           ByRef DS As MOD_DesignSection.DesignSection,
+                           ByRef DSindex As Integer,
+                           ByRef SP As MOD_Helical.Helical_Pile,
+                           ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
+                           ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
+                           ByRef MyB As MOD_BoringClass.Boring,
+                           ByRef MyAxLoads As MOD_LoadGroup.LoadGroup,
+                           ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
+                           ByVal OptionLimitSVEtoTopOfPile As Boolean,
+                           Optional ByVal Preduction As List(Of Double) = Nothing,
+                           Optional ByVal Predxx As List(Of Double) = Nothing,
+                           Optional ByVal Predyy As List(Of Double) = Nothing,
+                           Optional ByVal PRED_AXIAL As List(Of Double) = Nothing,
+                           Optional ByVal PRED_SIDE As List(Of Double) = Nothing)
+            ' Every step below works on tempSoils, one new Soil object per entry of MySoils, and
+            ' never on MySoils itself.
+            Dim tempSoils As New List(Of MODsoils.Soil)
+            For i = 0 To MySoils.Count - 1
+                tempSoils.Add(New MODsoils.Soil)
+                MySoils(i).CopyTo(tempSoils(i), False)
+            Next
+            Dim nStages As Integer = DS.GetNumberOfStages()
+            Me.IsCalculated = False
+            ExamineNonHelicalMaterialIndexes()
+            ' Loads for all stages are computed before capacities and ratios, which read them.
+            MyAxLoads.CalculateAllLoadsAllStages(DS)
+            ' RES is resized here, so this must run before any step that writes stage results.
+            InitializeResultsetc(SP, RES, DS)
+            Dim flag_PositiveOnly As Boolean = True
+            'Get soil capacities
+            If HA(0).PerformDepthAnalysis = False Then
+                MOD_ScratchWriter.MyScratch.WriteMSG("1. Analyze axial capacity for helical pile")
+                Me.CalculateSupportCapacities(DS, SP, tempSoils, RES.MyXML, RES, MyB, nStages, HA, OptionLimitSVEtoTopOfPile, PRED_AXIAL, PRED_SIDE, P3,
+                                              flag_PositiveOnly)
+            Else
+                MOD_ScratchWriter.MyScratch.WriteMSG("1. Analyze axial capacity for nonhelical pile")
+                Me.CalculateSupportCapacitiesDepthAnalysis(DS, SP, tempSoils, RES.MyXML, RES, MyB, nStages, HA, MyAxLoads, OptionLimitSVEtoTopOfPile, P3,
+                                                           MyTrapLoads, flag_PositiveOnly)
+            End If
+            If SP.IsHelical = True Then
+                MOD_ScratchWriter.MyScratch.WriteMSG("2. Analyze structural capacity for helical pile")
+                CalculateStructuralCapAllStages(SP, DS, HelicalAnchors, RES, MyAxLoads, HA)
+            End If
+            MOD_ScratchWriter.MyScratch.WriteMSG("3. Calculate axial ratios and pass loads.")
+            CalculateRatiosAndPassLoads(MyAxLoads, RES.MyXML, DS, False, SP, RES, HA, MyTrapLoads)
+            MOD_ScratchWriter.MyScratch.WriteMSG("4. Determine critical axial loads and stages.")
+            RES.DetermineCriticalLoadsAndStages()
+            Me.IsCalculated = True
+            ' The loop includes nStages, so nStages is the last stage index, not a count, and
+            ' DS.Stages must have an entry at that index.
+            For i = 0 To nStages
+                DS.Stages(i).IsCalculated = True
+            Next
+            MOD_ScratchWriter.MyScratch.WriteMSG("5. Perform settlement analysis.")
+            PerformSettlementAnalysis(tempSoils, SP, DS, HA, RES, flag_PositiveOnly)
+            SettlementAnalysis_PassCriticalValuesToDS(RES, HA)
+
+            SetStressRatios_PYresponseList(DS, RES, MyAxLoads)
+            RES.TorqueIsCalculated = False
+            ' Torque is analysed only for helical piles, with a torque factor profile of 0 or more
+            ' and torque analysis switched on in the first stage's settings.
+            If SP.IsHelical = True AndAlso HA(0).TorqueFactorProfile >= 0 And HA(0).PerformTorqueAnalysis = True Then
+                MOD_ScratchWriter.MyScratch.WriteMSG("5.5 Perform torque analysis for helical pile.")
+                CalculateInstallationTorqueDepthAnalysis(DS, tempSoils, SP, HA(0), RES, OptionLimitSVEtoTopOfPile, P3, MyTrapLoads)
+            End If
+
+            ' Wave and flow pressures for all stages are set before the stage loop, which builds
+            ' the wave trap loads from them.
+            Call CalculateWaveAndFlowPressuresForAllStagesSinglePile(DS, SP, RES)
+
+
+            'do lateral analysis on each of the stages 
+            Dim AnalysisType As Integer
+            Dim ULStype As Integer
+
+            Dim MyN As Integer
+            Dim flag_positive_forces As Boolean = True
+            ' HA is indexed per stage here, so it must hold at least as many entries as
+            ' RES.IsActive; HA(0) alone drives the stage-independent options above.
+            For MyN = 0 To RES.IsActive.GetUpperBound(0)
+                ' A new code is built for each stage. It is reset and then filled with that
+                ' stage's temporary user code, whose first entry supplies the resistance factor.
+                Dim MYCODE As MOD_SoilCodes.General_SoilCode = New MOD_SoilCodes.General_SoilCode
+                Call MOD_SoilCodes.Reset_SoilCode(MYCODE)
+                Call DS.Return_TempUserCode(MyN, DS.Return_UserCodeIndex, MYCODE)
+                ' Both directions are resized before the active check, so inactive or skipped
+                ' stages still get fresh, empty lateral results.
+                RES.Redim_LateralStageResults(RES.LateralPY(MyN), HA(MyN))
+                RES.Redim_LateralStageResults(RES.LateralPY_YY(MyN), HA(MyN))
+
+                If RES.IsActive(MyN) = True AndAlso HA(MyN).LateralAssume.IgnoreLateralAnalysisSinglepiles = False Then
+
+                    'Downdrag HELPER (Downdrag.vb)
+                    Dim selected_yned As Integer = -1
+                    ' Stays Nothing when downdrag is off, and is passed on as Nothing to the
+                    ' lateral runs.
+                    Dim DOWNDRAG_LoadCase As MOD_DesignSection.TrapLoadGroup
+
+                    If HA(MyN).DownDragSettings.ANALYSIS_TYPE > 0 Then
+                        DOWNDRAG_LoadCase = New MOD_DesignSection.TrapLoadGroup
+                        ' Shaft resistance is passed into the stage's stress points first, because
+                        ' the downdrag loads are generated from those same stress points.
+                        MOD_DownDrag.DownDragAnalysis.PassDownDragFromShaftResistance(RES.StressPoints(MyN))
+                        DOWNDRAG_LoadCase = MOD_DownDrag.DownDragAnalysis.GenerateDownDragLoads(HA(MyN).DownDragSettings,
+                                                                                                RES.StressPoints(MyN),
+                                                                                                flag_positive_forces,
+                                                                                                selected_yned,
+                                                                                                RES,
+                                                                                                MyN,
+                                                                                                Me,
+                                                                                                DS,
+                                                                                                SP,
+                                                                                                HA(MyN),
+                                                                                                MyAxLoads,
+                                                                                                MyTrapLoads,
+                                                                                                MYCODE,
+                                                                                                P3)
+                    End If
+
+                    ' Stays Nothing unless wave design or flood calculation is set for this stage.
+                    Dim Mywaveloads As TrapLoadGroup
+                    If DS.Stages(MyN).WaveSettings.DesignMethod > 0 Or DS.Stages(MyN).FloodSettings.CalculationMode > 0 Then
+                        Mywaveloads = GenerateWaveTrapLoadForLateralAnalysis(RES.StressPoints(MyN), SP, DS, MyN)
+                    End If
+                    If EnableLateralPileAnalysis = True Then
+                        MOD_ScratchWriter.MyScratch.WriteMSG("6.0: Lateral analysis for stage " & CStr(MyN))
+                        AnalysisType = HA(MyN).LateralAssume.AnalysisType
+                        MOD_ScratchWriter.MyScratch.WriteMSG("6.1: Adjust P-Y reduction factors for lateral pile analysis.")
+                        ' P-Y factors are adjusted only in analysis mode 1. Otherwise the stage's
+                        ' existing multipliers are used as they are.
+                        If DS.DeepFNDanalysisMode = 1 Then AdjustPYfactorsForLatAnalysis(Preduction, HA(MyN), MyN, SP.GetLength)
+                        ' Type 1 runs twice: a pushover run with ULStype 1, then the run with
+                        ' given loads and ULStype 0. The given-load run is always the last one for
+                        ' the stage.
+                        If HA(MyN).LateralAssume.AnalysisType = 1 Then
+                            MOD_ScratchWriter.MyScratch.WriteMSG("6.2 Perform push over lateral pile analysis.")
+                            ULStype = 1
+                            PerformLateralAnalysisOneStage(MyN, ULStype, False, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.S(0).F_RES, DOWNDRAG_LoadCase, selected_yned, False, Mywaveloads, P3, flag_positive_forces)
+                            MOD_ScratchWriter.MyScratch.WriteMSG("6.3 Perform lateral pile analysis with given loads")
+                            ULStype = 0
+                            PerformLateralAnalysisOneStage(MyN, ULStype, True, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.S(0).F_RES, DOWNDRAG_LoadCase, selected_yned, True, Mywaveloads, P3, flag_positive_forces)
+                        Else
+                            MOD_ScratchWriter.MyScratch.WriteMSG("6.3 Perform lateral pile analysis with given loads")
+                            ' For other types the analysis type itself is passed as ULStype.
+                            PerformLateralAnalysisOneStage(MyN, HA(MyN).LateralAssume.AnalysisType, True, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.S(0).F_RES, DOWNDRAG_LoadCase, selected_yned, True, Mywaveloads, P3, flag_positive_forces)
+                        End If
+                        ' Restores the analysis type read before the lateral runs, so the stage
+                        ' keeps its setting for the next run even if those runs change it.
+                        HA(MyN).LateralAssume.AnalysisType = AnalysisType
+                    Else
+                        Dim fy_assumed As Double = MyAxLoads.TotalLoadXmax(MyN)
+                    End If
+                End If
+            Next
+
+            ' Stone column checks run after all lateral runs, so they see the lateral stage
+            ' results.
+            If SP.GeneralType = 2 Then
+                CalculateStoneColumnStressChecks(SP, DS, RES)
+            End If
+
+            ' Lateral runs add loads to each stage's results, so the structural checks and ratios
+            ' are run again after the loop. They are skipped when lateral analysis is off.
+            If EnableLateralPileAnalysis = True Then
+                For i = 0 To nStages
+                    RES.DetermineCriticalStructuralCheck(i)
+                Next
+                'redo for lateral loads as some have been added by each stage results
+                CalculateRatiosAndPassLoads(MyAxLoads, RES.MyXML, DS, True, SP, RES, HA, MyTrapLoads)
+                SetStressRatios_PYresponseList(DS, RES, MyAxLoads)
+            End If
+            ' Runs again after the lateral and stone column steps so the critical loads and stages
+            ' include their results.
+            RES.DetermineCriticalLoadsAndStages()
+        End Sub
+        Public Sub InitializeResultsetc(ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef DS As MOD_DesignSection.DesignSection)
+            ' -1 marks a pile without plates. Otherwise this is the upper bound of the plate
+            ' array, raised by one for an external pipe. For example, 3 plates give 2, or 3 with
+            ' an external pipe.
+            Dim nPlates As Integer = -1
+            Dim nStages As Integer = DS.GetNumberOfStages()
+            If SP.IsHelical = True Then
+                nPlates = HelicalAnchors(SP.Index).MyPlates.GetUpperBound(0)
+                If HelicalAnchors(SP.Index).HasExternalPipe = True Then nPlates += 1
+            End If
+            RES.Redim_ResultsNstages(nStages, False, nPlates)
+
+
+            Dim i As Integer
+            ' Cleared before refilling so repeated runs do not add entries. The list gets nStages
+            ' + 1 entries only for model type 1 and stays empty otherwise.
+            RES.soilMeshResults.Clear()
+            For i = 0 To nStages
+                RES.IsActive(i) = SP.IsActive(i)
+                If DS.ModelType = 1 Then
+                    RES.soilMeshResults.Add(New MOD_PileCapResults.SoilmeshResults)
+                End If
+            Next
+        End Sub
+        Public Sub ExamineNonHelicalMaterialIndexes()
+            ' An exception from one section is caught, so the rest of the sections are still
+            ' checked.
+            For Each CITEM In NonHelicalSections
+                Try
+                    CITEM.CheckMaterialIndexes()
+                Catch ex As Exception
+
+                End Try
+            Next
+        End Sub
+        ''' <summary>
+        ''' Runs the same steps as Analyze up to downdrag load generation, but with no wave
+        ''' pressures and no lateral runs. The structural and lateral results are completed
+        ''' afterwards by FEMpostanalysisDesignSingle.
+        ''' </summary>
+        Public Sub FEMprerequisitesSingle(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
+                                 ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
+                                 ByRef MyB As MOD_BoringClass.Boring, ByRef MyAxLoads As MOD_LoadGroup.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
+                                 ByVal OptionLimitSVEtoTopOfPile As Boolean, Optional ByVal Preduction As List(Of Double) = Nothing,
+                                 Optional ByVal Predxx As List(Of Double) = Nothing, Optional ByVal Predyy As List(Of Double) = Nothing, Optional ByVal PRED_AXIAL As List(Of Double) = Nothing, Optional ByVal PRED_SIDE As List(Of Double) = Nothing)
+            Dim tempSoils As New List(Of MODsoils.Soil)
+            Dim flag_PositiveOnly As Boolean = True
+            Dim i As Integer
+            For i = 0 To MySoils.Count - 1
+                tempSoils.Add(New MODsoils.Soil)
+                MySoils(i).CopyTo(tempSoils(i), False)
+            Next
+
+
+            Dim nStages As Integer = DS.GetNumberOfStages()
+
+            Me.IsCalculated = False
+            MyAxLoads.CalculateAllLoadsAllStages(DS)
+
+            'initialize results
+            Dim nPlates As Integer = -1
+            If SP.IsHelical = True Then
+                nPlates = HelicalAnchors(SP.Index).MyPlates.GetUpperBound(0)
+                If HelicalAnchors(SP.Index).HasExternalPipe = True Then nPlates += 1
+            End If
+            RES.Redim_ResultsNstages(nStages, False, nPlates)
+
+            RES.soilMeshResults.Clear()
+            For i = 0 To nStages
+                RES.IsActive(i) = SP.IsActive(i)
+                If DS.ModelType = 1 Then
+                    RES.soilMeshResults.Add(New MOD_PileCapResults.SoilmeshResults)
+                End If
+            Next
+
+
+            'Get soil capacities
+            If HA(0).PerformDepthAnalysis = False Then
+                MOD_ScratchWriter.MyScratch.WriteMSG("1. Analyze axial capacity for helical pile")
+                Me.CalculateSupportCapacities(DS, SP, tempSoils, RES.MyXML, RES, MyB, nStages, HA, OptionLimitSVEtoTopOfPile, PRED_AXIAL, PRED_SIDE, P3,
+                                              flag_PositiveOnly)
+            Else
+                MOD_ScratchWriter.MyScratch.WriteMSG("1. Analyze axial capacity for nonhelical pile")
+                Me.CalculateSupportCapacitiesDepthAnalysis(DS, SP, tempSoils, RES.MyXML, RES, MyB, nStages, HA, MyAxLoads, OptionLimitSVEtoTopOfPile, P3,
+                                                           MyTrapLoads, flag_PositiveOnly)
+            End If
+            If SP.IsHelical = True Then
+                MOD_ScratchWriter.MyScratch.WriteMSG("2. Analyze structural capacity for helical pile")
+                CalculateStructuralCapAllStages(SP, DS, HelicalAnchors, RES, MyAxLoads, HA)
+            End If
+
+
+            MOD_ScratchWriter.MyScratch.WriteMSG("3. Calculate axial ratios and pass loads.")
+            CalculateRatiosAndPassLoads(MyAxLoads, RES.MyXML, DS, False, SP, RES, HA, MyTrapLoads)
+
+            MOD_ScratchWriter.MyScratch.WriteMSG("4. Determine critical axial loads and stages.")
+            RES.DetermineCriticalLoadsAndStages()
+            Me.IsCalculated = True
+            For i = 0 To nStages
+                DS.Stages(i).IsCalculated = True
+            Next
+
+            MOD_ScratchWriter.MyScratch.WriteMSG("5. Perform settlement analysis.")
+            PerformSettlementAnalysis(tempSoils, SP, DS, HA, RES, flag_PositiveOnly)
+
+            SettlementAnalysis_PassCriticalValuesToDS(RES, HA)
+
+            SetStressRatios_PYresponseList(DS, RES, MyAxLoads)
+            RES.TorqueIsCalculated = False
+            If SP.IsHelical = True AndAlso HA(0).TorqueFactorProfile >= 0 And HA(0).PerformTorqueAnalysis = True Then
+                MOD_ScratchWriter.MyScratch.WriteMSG("5.5 Perform torque analysis for helical pile.")
+                CalculateInstallationTorqueDepthAnalysis(DS, tempSoils, SP, HA(0), RES, OptionLimitSVEtoTopOfPile, P3, MyTrapLoads)
+            End If
+
+            Dim MyN As Integer
+            For MyN = 0 To RES.IsActive.GetUpperBound(0)
+                Dim MYCODE As MOD_SoilCodes.General_SoilCode = New MOD_SoilCodes.General_SoilCode
+                Call MOD_SoilCodes.Reset_SoilCode(MYCODE)
+                Call DS.Return_TempUserCode(MyN, DS.Return_UserCodeIndex, MYCODE)
+                RES.Redim_LateralStageResults(RES.LateralPY(MyN), HA(MyN))
+                RES.Redim_LateralStageResults(RES.LateralPY_YY(MyN), HA(MyN))
+
+                If RES.IsActive(MyN) = True AndAlso HA(MyN).LateralAssume.IgnoreLateralAnalysisSinglepiles = False Then
+
+                    'Downdrag HELPER (Downdrag.vb)
+                    Dim selected_yned As Integer = -1
+                    Dim DOWNDRAG_LoadCase As MOD_DesignSection.TrapLoadGroup = Nothing
+
+                    If HA(MyN).DownDragSettings.ANALYSIS_TYPE > 0 Then
+                        DOWNDRAG_LoadCase = New MOD_DesignSection.TrapLoadGroup
+                        MOD_DownDrag.DownDragAnalysis.PassDownDragFromShaftResistance(RES.StressPoints(MyN))
+                        DOWNDRAG_LoadCase = MOD_DownDrag.DownDragAnalysis.GenerateDownDragLoads(HA(MyN).DownDragSettings,
+                                                                                                RES.StressPoints(MyN),
+                                                                                                flag_PositiveOnly,
+                                                                                                selected_yned,
+                                                                                                RES,
+                                                                                                MyN,
+                                                                                                Me, DS, SP, HA(MyN), MyAxLoads, MyTrapLoads, MYCODE, P3)
+                    End If
+                End If
+            Next
+        End Sub
+        ''' <summary>
+        ''' Combines the stress point results, rechecks structural capacity for every stage, then
+        ''' repeats the final lateral ratio pass and critical load search from Analyze.
+        ''' </summary>
+        Public Sub FEMpostanalysisDesignSingle(ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
+                                 ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
+                                 ByRef MyB As MOD_BoringClass.Boring, ByRef MyAxLoads As MOD_LoadGroup.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
+                                 ByVal OptionLimitSVEtoTopOfPile As Boolean, Optional ByVal Preduction As List(Of Double) = Nothing,
+                                 Optional ByVal Predxx As List(Of Double) = Nothing, Optional ByVal Predyy As List(Of Double) = Nothing, Optional ByVal PRED_AXIAL As List(Of Double) = Nothing, Optional ByVal PRED_SIDE As List(Of Double) = Nothing)
+
+            Dim nStages As Integer = DS.GetNumberOfStages()
+            RES.SetCombinedStressPointResults()
+            Dim i As Integer
+            For i = 0 To nStages
+                CalculateStructuralCapacityWithCodesStressPoints(i, SP, DS, HelicalAnchors, RES.StressPoints(i), HA(i), RES, MyAxLoads, True, True)
+            Next
+            If EnableLateralPileAnalysis = True Then
+                For i = 0 To nStages
+                    RES.DetermineCriticalStructuralCheck(i)
+                Next
+                'redo for lateral loads as some have been added by each stage results
+                CalculateRatiosAndPassLoads(MyAxLoads, RES.MyXML, DS, True, SP, RES, HA, MyTrapLoads)
+                SetStressRatios_PYresponseList(DS, RES, MyAxLoads)
+            End If
+            RES.DetermineCriticalLoadsAndStages()
+        End Sub
+        Private Sub AdjustPYfactorsForLatAnalysis(ByRef Preduction As List(Of Double), ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef MyN As Integer, ByVal PileLength As Double)
+            ' Multipliers are switched off first, so a stage with no factor, or a factor of
+            ' exactly 1, never keeps multipliers from an earlier stage.
+            HA.LateralAssume.UsePYmultipliers = False
+            If Preduction Is Nothing OrElse Preduction.Count = 0 Then Exit Sub
+            Dim nMyred As Integer = Preduction.Count - 1
+            ' The factor for stage MyN is used, or the last one if the list is shorter. For
+            ' example, with 3 factors, stage 5 uses index 2.
+            If MyN <= nMyred Then nMyred = MyN
+            If Preduction(nMyred) <> 1 Then
+                HA.LateralAssume.UsePYmultipliers = True
+                Call HA.SetPYMult(Preduction(nMyred), 1, PileLength)
+            End If
+
+        End Sub
+        Private Sub AdjustPYfactorsForLatAnalysisXY(ByRef Preduction As List(Of Double), ByRef LateralAssume As MOD_HelicalPileAnalysisSettings.LateralPileAnalysisAssumptions, ByRef MyN As Integer, ByVal PileLength As Double)
+            ' Same rule as the settings-level version: switched off first, and on only for a
+            ' factor other than 1.
+            LateralAssume.UsePYmultipliers = False
+            If Preduction Is Nothing OrElse Preduction.Count = 0 Then Exit Sub
+            Dim nMyred As Integer = Preduction.Count - 1
+            If MyN <= nMyred Then nMyred = MyN
+            If Preduction(nMyred) <> 1 Then
+                LateralAssume.UsePYmultipliers = True
+                Call LateralAssume.SetPYMult(Preduction(nMyred), 1, PileLength)
+            End If
+
+        End Sub
+        Public Sub CalculateSupportCapacities(ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_Helical.Helical_Pile, ByRef tempSoils As List(Of MODsoils.Soil),
+                                              ByRef MyXL() As MOD_XmlResults.MyXML_Result, ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
+                                              ByRef MyB As MOD_BoringClass.Boring, ByRef nStages As Integer, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
+                                              ByRef OptionLimitSVEtopOfPile As Boolean, PRED_AXIAL As List(Of Double), PRED_SIDE As List(Of Double), ByRef P3 As MOD_3D_Project.Project3D_Deep,
+                                              ByVal OptIncludeExternalRC As Boolean)
+            'reset fdepth values
+            RES.FdepthCOMP = Nothing
+            RES.FdepthCOMP_ULT = Nothing
+            RES.FdepthTEN = Nothing
+            RES.FdepthTEN_ULT = Nothing
+            RES.Zdepth = Nothing
+            CalculateCapacitiesBase(P3, DS, HelicalAnchors, MyB, tempSoils, MyXL, SP, RES, nStages, HA, OptionLimitSVEtopOfPile, OptIncludeExternalRC, PRED_AXIAL, PRED_SIDE)
+        End Sub
+
+    End Class
+#End Region
+
+#End Region
+
+End Module

@@ -1,0 +1,18 @@
+Public Class MeshQuad
+
+    Public node1 As Integer
+    Public node2 As Integer
+    Public node3 As Integer
+    Public node4 As Integer
+    Public CenterX As Double
+    Public CenterY As Double
+    Sub New(node1, node2, node3, node4, xc, yc)
+        Me.node1 = node1
+        Me.node2 = node2
+        Me.node3 = node3
+        Me.node4 = node4
+        Me.CenterX = xc
+        Me.CenterY = yc
+    End Sub
+
+End Class

@@ -1,0 +1,609 @@
+Imports HelixPile.IMG_Settings
+Imports HelixPile.MOD_SPT
+Imports DeepEx
+Imports DeepEx.Utilities
+
+Partial Module ModMain
+
+#Region "Globals"
+
+
+#End Region
+
+
+#Region "Unit Conversions"
+    Public Sub ModifyUnitsNew(ByVal MyU1 As Integer, ByVal MyU2 As Integer, ByRef UC() As UnitConversion, ByVal DoRound As Boolean, ByRef DS() As DesignSection, Optional AskWaterConvert As Boolean = True)
+
+
+        Dim U As UnitConversion = DetermineUnitConvertor(UC(MyU1), UC(MyU2))
+        Dim II, I As Integer
+
+        'Update Tiebacks
+        Try
+            Dim UB As Integer = Tiebacks.GetUpperBound(0)
+            For I = 0 To UB
+                ModifyUnits_Tieback(Tiebacks(I), U, DoRound)
+            Next I
+        Catch ex As Exception
+        End Try
+        Try
+            Dim UB As Integer = Project3D.Soils.Count - 1
+            For I = 0 To UB
+                ModifyUnits_Soil(Project3D.Soils(I), U, DoRound)
+            Next
+        Catch ex As Exception
+        End Try
+
+
+
+        Try
+            Dim UB As Integer = Project3D.Borings.Count - 1
+
+            For I = 0 To UB
+                Try
+                    ModifyUnits_Layers(Project3D.Borings(I), U, DoRound)
+                Catch ex As Exception
+
+                End Try
+            Next
+        Catch ex As Exception
+        End Try
+
+
+        Try
+            Dim UB As Integer = HelicalAnchors.GetUpperBound(0)
+
+            For I = 0 To UB
+                HelicalAnchors(I).ModifyUnits(U, DoRound)
+            Next
+        Catch ex As Exception
+        End Try
+
+        Try
+            For Each Fin In Project3D.PileFinConfigs
+                Fin.ModifyUnits(U.D, DoRound, U.rD)
+            Next
+
+        Catch ex As Exception
+        End Try
+
+        Try
+            ' Indexes run from 1 to Count and are shifted by one, so every element from 0 to Count
+            ' - 1 is visited and an empty list does nothing.
+            Dim UB As Integer = NonHelicalSections.Count
+            For I = 1 To UB
+                With NonHelicalSections(I - 1)
+                    .ModifyUnits(U, DoRound)
+                End With
+            Next I
+        Catch ex As Exception
+
+        End Try
+
+
+        Try
+            Dim UB As Integer = PrestressedReinforcements.Count - 1
+            For I = 0 To UB
+                PrestressedReinforcements(I).ModifyUnits(U, DoRound)
+            Next
+
+        Catch ex As Exception
+        End Try
+
+        ' The design-section loop has no wrapper. An exception from ModifyUnits_Stage or the
+        ' project-info steps ends the whole conversion, and DS must not be Nothing.
+        Dim UB2 As Integer = DS.GetUpperBound(0)
+        I = 0
+        Do While I <= UB2
+            ModifyUnits_Stage(DS(I).Stages, U, DoRound)
+
+
+            'Update footings 
+            'Update footings and supports
+            Try
+
+                For Each fft In DS(I).Footings
+                    fft.modifyunits(U, DoRound, DS(I))
+                Next
+            Catch ex As Exception
+
+            End Try
+            Try
+
+
+                For Each pp In DS(I).Supports
+                    pp.ModifyUnits(U, DoRound, DS(I))
+                Next
+            Catch ex As Exception
+
+            End Try
+            ' Plate positions are regenerated only after every support in this section has been
+            ' converted, so they come from the new-unit dimensions.
+            Try
+                For Each pp In DS(I).Supports
+                    pp.MyPile.GeneratePlatePositions(True)
+                    DS(I).UpdateAllPlatePositions(True)
+                Next
+
+            Catch ex As Exception
+
+            End Try
+
+
+            'Update surcharges
+            Try
+
+                For II = 0 To DS(I).Surcharges.Count - 1
+                    DS(I).Surcharges(II).modifyunits(U, DoRound)
+                Next
+
+
+            Catch ex As Exception
+
+            End Try
+
+            Try
+
+                For II = 0 To DS(I).LineLoads.Count - 1
+                    ModifyUnits_LineLoads(DS(I).LineLoads(II), U, DoRound, DS(I))
+                Next
+
+
+            Catch ex As Exception
+
+            End Try
+
+
+            Try
+
+
+                ModifyUnits_GroundWater(DS(I).Water, U, DoRound, DS(I))
+
+
+            Catch ex As Exception
+
+            End Try
+
+
+            Try
+
+
+                If DS(I).PorePressureLines IsNot Nothing Then
+                    For II = 0 To DS(I).PorePressureLines.Count - 1
+                        DS(I).PorePressureLines(II).ModifyUnits(U, DoRound)
+                    Next
+                End If
+
+            Catch ex As Exception
+
+            End Try
+
+            ' This must run before the IsCalculated flags are cleared below, because it only
+            ' converts pore pressures for stages that are both flow-net-calculated and calculated.
+            For II = 0 To DS(I).Stages.GetUpperBound(0)
+                If DS(I).Stages(II).FlowNetIsCalculated And DS(I).Stages(II).IsCalculated Then
+                    Try
+                        ModifyUnits_FlowNet(DS(I).Stages(II).Pwp, U, DoRound)
+                    Catch ex As Exception
+
+                    End Try
+                End If
+            Next
+
+            DS(I).IsCalculated = False
+
+            For II = 0 To DS(I).Stages.GetUpperBound(0)
+                DS(I).Stages(II).IsCalculated = False
+
+            Next
+            ' The stored unit system is one-based (MyU2 + 1), while MyU1 and MyU2 index UC from
+            ' zero.
+            DS(I).MyInfo.UnitSystem = MyU2 + 1
+            DS(I).ProjectInfo.UnitSystem = MyU2 + 1
+
+
+            ' Any target other than index 0 gets a 2/1 grid spacing. Index 0 gets 10/5.
+            If DS(I).MyInfo.UnitSystem >= 2 Then
+                DS(I).GlobalXY.MajorGridY = 2
+                DS(I).GlobalXY.MinorGridY = 1
+                DS(I).GlobalXY.MajorGridX = 2
+                DS(I).GlobalXY.MinorGridX = 1
+
+            Else
+                DS(I).GlobalXY.MajorGridY = 10
+                DS(I).GlobalXY.MinorGridY = 5
+                DS(I).GlobalXY.MajorGridX = 10
+                DS(I).GlobalXY.MinorGridX = 5
+
+            End If
+
+            DS(I).MyInfo.UnitSystem = MyU2 + 1
+            ModifyUnits_ProjectInfo(DS(I).MyInfo, U, DoRound)
+            ModifyUnits_ProjectInfo(DS(I).ProjectInfo, U, DoRound)
+
+            ResetProjectInfo(DS(I).MyInfo, DS(I).MyInfo.UnitSystem)
+            ResetProjectInfo(DS(I).ProjectInfo, DS(I).MyInfo.UnitSystem)
+
+            DS(I).MyInfo = DS(I).ProjectInfo
+            ' The view extents are copied from ProjectInfo only after its bounds have been
+            ' converted and reset above, so the grid frames the rescaled model.
+            DS(I).GlobalXY.Xmin = DS(I).ProjectInfo.Left
+            DS(I).GlobalXY.Xmax = DS(I).ProjectInfo.Right
+            DS(I).GlobalXY.Ymax = DS(I).ProjectInfo.Top
+            DS(I).GlobalXY.Ymin = DS(I).ProjectInfo.Bottom
+            DS(I).GlobalXY.Xtitle = "X (" & DS(I).MyInfo.UnitL & ")"
+            DS(I).GlobalXY.Ytitle = "Z (" & DS(I).MyInfo.UnitL & ")"
+            Recheck_Stages(DS(I).Stages, DS(I).ProjectInfo, DS(I))
+            SetDefaultGlobal(DS(I).GlobalXY, DS(0).MyInfo)
+
+
+            Try
+
+                If DS(I).LayerLines IsNot Nothing Then
+                    For II = 0 To DS(I).LayerLines.Count - 1
+                        DS(I).LayerLines(II).ModifyUnits(U, DoRound)
+                    Next
+                End If
+            Catch ex As Exception
+
+            End Try
+            I = I + 1
+        Loop
+
+        ModifyUnits_Materials(Concrete, U, DoRound)
+        ModifyUnits_Materials(Steel, U, DoRound)
+        ModifyUnits_Materials(RebarSteel, U, DoRound)
+        ModifyUnits_Materials(UserMat, U, DoRound)
+        ModifyUnits_Materials(Timber, U, DoRound)
+
+        ' GeneralInfo is always taken from the first design section.
+        Project3D.GeneralInfo = DS(0).ProjectInfo
+        ResetProjectInfo(GeneralInfo, MyU2 + 1)
+
+        Try
+            SPT_Analysis_Settings.ModifyUnits(U)
+        Catch ex As Exception
+        End Try
+        Try
+
+            If Project3D.SPT_Records IsNot Nothing Then
+                For I = 0 To Project3D.SPT_Records.Count - 1
+                    Project3D.SPT_Records(I).ConvertUnits(U, DoRound)
+                Next
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+
+            If LoadTestRecords IsNot Nothing Then
+                For I = 0 To LoadTestRecords.GetUpperBound(0)
+                    LoadTestRecords(I).ModifyUnits(U, DoRound)
+                Next
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+
+            If LoadTestRecordsLat IsNot Nothing Then
+                For I = 0 To LoadTestRecordsLat.GetUpperBound(0)
+                    LoadTestRecordsLat(I).ModifyUnits(U, DoRound)
+                Next
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+
+            If TorqueInstallationProfiles IsNot Nothing Then
+                For I = 0 To TorqueInstallationProfiles.GetUpperBound(0)
+                    TorqueInstallationProfiles(I).ModifyUnits(U, DoRound)
+                Next
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Dim BB As Boolean = False
+        If MyU2 = 0 Then
+            Dim Sx As String
+            Sx = "Would you like to change the water density to 62.4 pcf?"
+
+            ' With AskWaterConvert False, BB stays False, so the density is never overwritten
+            ' without the prompt.
+            If AskWaterConvert = True Then
+
+                If MsgBox(Sx, MsgBoxStyle.YesNo, "Recommendation: Water density") = MsgBoxResult.Yes Then
+                    BB = True
+                Else
+                    BB = False
+                End If
+            End If
+            If BB = True Then
+                For III = 0 To DS.GetUpperBound(0)
+                    DS(III).Water.g = 62.4
+                Next
+            End If
+        ElseIf MyU1 = 0 And MyU2 >= 1 Then
+            Dim Sx As String
+            Sx = "Would you like to change the water density to 10 kN/m3?"
+            If AskWaterConvert = True Then
+                If MsgBox(Sx, MsgBoxStyle.YesNo, "Recommendation: Water density") = MsgBoxResult.Yes Then
+                    BB = True
+                Else
+                    BB = False
+                End If
+            End If
+            If BB = True Then
+                For III = 0 To DS.GetUpperBound(0)
+                    ' The factor 10 is taken to be in unit system 1 and rescaled by the g ratio of
+                    ' the target. The global UnitConvert is used here, not UC. With equal g
+                    ' factors the result stays 10.
+                    DS(III).Water.g = 10 * UnitConvert(1).g / UnitConvert(MyU2).g
+                Next
+            End If
+        End If
+        ' These loops have no guard. GeoTextiles and StoneColumnSections must exist, or For Each
+        ' throws.
+        For Each GT In Project3D.GeoTextiles
+            GT.ModifyUnits_Geotextile(U, DoRound)
+        Next
+
+        For Each Scs In Project3D.StoneColumnSections
+            Scs.ModifyUnits(U, DoRound)
+        Next
+
+
+    End Sub
+
+    ''' <summary>
+    ''' Converts every stage in place. Lengths are rounded to fixed or U.r* decimals when DoRound is
+    ''' set. DX_Clough and the EQ_U values are scaled but never rounded.
+    ''' </summary>
+    Public Sub ModifyUnits_Stage(ByRef ST() As Stage, ByVal U As UnitConversion, ByVal DoRound As Boolean)
+
+        Dim J, I As Integer
+        Dim UB As Integer = ST.GetUpperBound(0)
+
+        For I = 0 To UB
+            For J = 0 To ST(I).SurfaceL.GetUpperBound(0)
+                ST(I).SurfaceL(J).X *= U.L
+                ST(I).SurfaceL(J).Y *= U.L
+                If DoRound = True Then
+                    ST(I).SurfaceL(J).X = Math.Round(ST(I).SurfaceL(J).X, 3)
+                    ST(I).SurfaceL(J).Y = Math.Round(ST(I).SurfaceL(J).Y, 3)
+                End If
+
+            Next
+            ST(I).Water.Z *= U.L
+            ST(I).Water.Zexc *= U.L
+            ST(I).ReqToe *= U.L
+            ST(I).Zcut *= U.L
+            If DoRound = True Then
+                ST(I).ReqToe = Math.Round(ST(I).ReqToe, 3)
+                ST(I).Zcut = Math.Round(ST(I).Zcut, 3)
+                ST(I).Water.Z = Math.Round(ST(I).Water.Z, 3)
+                ST(I).Water.Zexc = Math.Round(ST(I).Water.Zexc, 3)
+            End If
+        Next
+
+
+        For I = 0 To UB
+            ' This is stress per length. For example, 3 with U.S = 2 and U.L = 0.5 becomes 3 * 4 =
+            ' 12.
+            ST(I).Drive_TwoStep_RM1 *= U.S / U.L
+            ST(I).Drive_TwoStep_RM2 *= U.S / U.L
+            If DoRound = True Then
+                ST(I).Drive_TwoStep_RM1 = Math.Round(ST(I).Drive_TwoStep_RM1, 4)
+                ST(I).Drive_TwoStep_RM2 = Math.Round(ST(I).Drive_TwoStep_RM2, 4)
+            End If
+
+            ST(I).EQ_Ubot *= U.S
+            ST(I).EQ_Utop *= U.S
+            ST(I).EQ_Zbot *= U.L
+            ST(I).EQ_Ztop *= U.L
+            ST(I).EQ_DXallowDes *= U.Dx
+            ST(I).EQ_aMax *= U.L
+            ST(I).EQ_vMax *= U.L
+
+            If DoRound = True Then
+                ST(I).EQ_DXallowDes = Math.Round(ST(I).EQ_DXallowDes, U.rDx)
+                ST(I).EQ_aMax = Math.Round(ST(I).EQ_aMax, U.rL)
+                ST(I).EQ_vMax = Math.Round(ST(I).EQ_vMax, U.rL)
+
+            End If
+
+            ST(I).PassiveMaxPressure *= U.S
+            If DoRound Then ST(I).PassiveMaxPressure = Math.Round(ST(I).PassiveMaxPressure, U.rS)
+
+        Next
+        For I = 0 To UB
+            ST(I).DX_Clough *= U.Dx
+        Next
+
+
+        For I = 0 To UB
+            ST(I).HelicalSettings.ModifyUnits(U, DoRound)
+        Next
+
+
+    End Sub
+    Public Sub ModifyUnits_Tieback(ByRef S As Tieback, ByVal U As UnitConversion, ByVal DoRound As Boolean)
+        S.Dfix *= U.Dx
+        S.Dinternal *= U.Dx
+        S.Dstrand *= U.Dx
+        S.Afree *= U.A
+        S.Astrand *= U.A
+        S.Afix *= U.A
+        ' Moment of inertia is length to the fourth power. For example, Dx = 10 scales Ixx by
+        ' 10,000.
+        S.Ixx *= U.Dx ^ 4
+        S.Sxx *= U.Sx
+        S.Efix *= U.E
+        S.Efree *= U.E
+        S.Fc *= U.fc
+        S.Fy *= U.fc
+        S.Pressure *= U.PR
+        S.Clim1 *= U.S
+        S.Clim2 *= U.S
+        S.Fall *= U.F
+        S.FallGEO *= U.F
+        S.Fmax *= U.F
+        S.FmaxGEO *= U.F
+        If DoRound = True Then
+            S.Dfix = Math.Round(S.Dfix, U.rD)
+            S.Dinternal = Math.Round(S.Dinternal, U.rD)
+            S.Dstrand = Math.Round(S.Dstrand, U.rD)
+            ' Afree keeps two more decimals than the other areas, and Ixx and Sxx keep three more
+            ' than their base precision.
+            S.Afree = Math.Round(S.Afree, U.rA + 2)
+            S.Astrand = Math.Round(S.Astrand, U.rA)
+            S.Afix = Math.Round(S.Afix, U.rA)
+            S.Ixx = Math.Round(S.Ixx, U.rI + 3)
+            S.Sxx = Math.Round(S.Sxx, U.rSx + 3)
+            S.Efix = Math.Round(S.Efix, U.rE)
+            S.Efree = Math.Round(S.Efree, U.rE)
+            S.Fc = Math.Round(S.Fc, U.rfc)
+            S.Fy = Math.Round(S.Fy, U.rfc)
+            S.Pressure = Math.Round(S.Pressure, 2)
+            S.Clim1 = Math.Round(S.Clim1, U.rS)
+            S.Clim2 = Math.Round(S.Clim2, U.rS)
+            S.Fall = Math.Round(S.Fall, U.rF)
+            S.FallGEO = Math.Round(S.FallGEO, U.rF)
+            S.Fmax = Math.Round(S.Fmax, U.rF)
+            S.FmaxGEO = Math.Round(S.FmaxGEO, U.rF)
+
+        End If
+
+    End Sub
+    ''' <summary>
+    ''' Px, Pz and Z hold one entry per stage. Each array needs at least as many entries as DS has
+    ''' stages, or indexing throws.
+    ''' </summary>
+    Public Sub ModifyUnits_LineLoads(ByRef L As LineLoad, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As DesignSection)
+        Dim J As Integer
+        Dim UB As Integer = DS.Stages.GetUpperBound(0)
+        For J = 0 To UB
+            ' Line loads are force per length. For example, 5 with U.F = 4 and U.L = 2 becomes 10.
+            L.Px(J) *= U.F / U.L
+            L.Pz(J) *= U.F / U.L
+            L.Z(J) *= U.L
+        Next
+
+        L.X *= U.L
+        If DoRound = True Then
+            For J = 0 To UB
+                L.Px(J) = Math.Round(L.Px(J), 3)
+                L.Pz(J) = Math.Round(L.Pz(J), 3)
+                L.Z(J) = Math.Round(L.Z(J), U.rL + 1)
+
+            Next
+            L.X = Math.Round(L.X, U.rL)
+
+        End If
+    End Sub
+    Public Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As DesignSection)
+        Dim UB As Integer = DS.Stages.GetUpperBound(0)
+        ' Only the unit weight is converted here. Stage water levels are scaled in
+        ' ModifyUnits_Stage.
+        GW.g *= U.g
+
+        If DoRound = True Then
+            GW.g = Math.Round(GW.g, U.rg)
+        End If
+    End Sub
+
+    Public Sub ModifyUnits_Layers(ByRef L As Boring, ByVal U As UnitConversion, ByVal DoRound As Boolean)
+
+        Dim J, I As Integer
+        Dim NL As Integer
+        NL = L.Nlayers
+        L.X *= U.L
+        L.Y *= U.L
+        L.Z *= U.L
+
+        ' Layers are indexed from 1 to Nlayers. Slot 0 is never touched, and Nlayers = 0 converts
+        ' only X, Y and Z.
+        For I = 1 To NL
+
+            L.MyLayers(I).EL *= U.L
+
+        Next I
+
+        If DoRound = True Then
+
+
+            For I = 1 To NL
+
+                L.MyLayers(I).EL = Math.Round(L.EL(I), 3)
+
+            Next I
+            L.X = Math.Round(L.X, 3)
+            L.Y = Math.Round(L.Y, 3)
+            L.Z = Math.Round(L.Z, 3)
+
+        End If
+
+    End Sub
+    Public Sub ModifyUnits_FlowNet(ByRef G(,) As GroundWaterPoint, ByVal U As UnitConversion, ByVal DoRound As Boolean)
+        Dim I, J, UBI, UBJ As Integer
+        UBI = G.GetUpperBound(0)
+        UBJ = G.GetUpperBound(1)
+
+        For I = 0 To UBI
+            For J = 0 To UBJ
+                G(I, J).H *= U.L
+                G(I, J).Ho *= U.L
+                G(I, J).Hp *= U.L
+                G(I, J).u *= U.S
+                ' Permeabilities use the Dx factor, not the L factor, and are rounded to 9
+                ' decimals.
+                G(I, J).kx *= U.Dx
+                G(I, J).ky *= U.Dx
+                G(I, J).X *= U.L
+                G(I, J).Y *= U.L
+            Next J
+        Next I
+        ' X and Y are scaled but never rounded, unlike the heads and pore pressures.
+        If DoRound = True Then
+            For I = 0 To UBI
+                For J = 0 To UBJ
+                    G(I, J).H = Math.Round(G(I, J).H, U.rL)
+                    G(I, J).Ho = Math.Round(G(I, J).Ho, U.rL)
+                    G(I, J).Hp = Math.Round(G(I, J).Hp, U.rL)
+                    G(I, J).u = Math.Round(G(I, J).u, U.rS)
+                    G(I, J).kx = Math.Round(G(I, J).kx, 9)
+                    G(I, J).ky = Math.Round(G(I, J).ky, 9)
+                Next J
+            Next I
+        End If
+
+
+    End Sub
+    Public Sub ModifyUnits_ProjectInfo(ByRef MyI As ProjectInformation, ByVal U As UnitConversion, ByVal DoRound As Boolean)
+        MyI.Left *= U.L
+        MyI.Right *= U.L
+        MyI.Top *= U.L
+        MyI.Bottom *= U.L
+
+        ' Bounds are rounded to a fixed 3 decimals whatever the unit system.
+        If DoRound = True Then
+            MyI.Left = Math.Round(MyI.Left, 3)
+            MyI.Right = Math.Round(MyI.Right, 3)
+            MyI.Top = Math.Round(MyI.Top, 3)
+            MyI.Bottom = Math.Round(MyI.Bottom, 3)
+        End If
+    End Sub
+
+#End Region
+
+
+#Region "3D Section and Tieback Save and load"
+
+#End Region
+
+End Module

@@ -1,0 +1,734 @@
+Imports System.Windows.Forms.DataVisualization.Charting
+Imports System.Drawing.Imaging
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports HelixPile.SharedClass_OBJECTS.SharedClass_Main
+Imports HelixPile.MOD_2Dinterface
+Imports HelixPile.MOD_2Dinterface.DeepFND
+Imports Microsoft.Office.Interop
+
+Partial Module MOD_DesignSection
+''' <summary>
+''' Set by ExamineTemporaryFileDirectory, without a trailing backslash.
+''' </summary>
+Public GMSHdirectory As String        '   /TemporaryFiles/ScratchFiles
+Partial Public Class DesignSection
+    ''' <summary>
+    ''' One design section with its inputs, options and summary results. Arrays of these are written
+    ''' and read as DesignSection elements.
+    ''' </summary>
+    Public Name As String
+    Public AngleFromY As Double
+    Public Nstages As Integer     'how many stages are in the design section
+    Public StageCur As Integer  'what is the current stage being analyzed
+    Public CalculationState As Integer '0 no calculation; 1 partially completed; 2 widely completed (not every segment); 3 completed OK; 5 completed with (internal error)
+    Public ProjectInfo As MODprojectInfo.ProjectInformation
+    Public MyInfo As MODprojectInfo.ProjectInformation
+    Public GlobalXY As MODgraphs.GraphSetting
+    Public SurfaceSettings() As MODgraphs.DataSeriesSettings 'settings to draw surfaces
+    Public WaterSettings() As MODgraphs.DataSeriesSettings 'settings to draw surfaces
+    Public LayerLineSettings() As MODgraphs.DataSeriesSettings
+    Public Water As MODwater.GroundWater 'water profile
+    Public Stages() As MOD_StageClass.Stage 'Stages to analyze
+    Public UseRightWall As Boolean
+    Public UseSprings As Boolean
+    Public Surfaces() As ModBorings.Surface 'Surface of soil to analyze
+    Public MySteelCode As Integer           'Code used by supports (MOD_SoilCodes.GeneralCodeModes(iCode)
+    Public MySupportSteelCodeALL As Integer     'Considers all loading conditions
+    Public MySupportSteelCodeULT As Integer     'Considers only ultimate loading conditions
+    Public UseServiceConcreteCodeIfApplicable As Boolean 'In case of CSA A23.3-04, if True, considers service earth pressure load factors only
+    Public BuildingUsed(,) As Boolean        'each footing is used by at least one building configuration; first index is footing; second index is building index
+    Public FootingUsed(,) As Boolean         'each footing should be investigated for at least one load condition; first index is footing; second index is load index
+    Public SteelCodeIndex As Integer 'index of the code A (AISC LRFD); B (AISC ASD) or other steel code
+    Public ConcCodeIndex As Integer  'index of concrete design code
+    Public TimberCodeIndex As Integer 'index of timber design code
+    Public MySupportConcCodeALL As Integer     'Considers all loading conditions
+    Public MySupportConcCodeULT As Integer     'Considers only ultimate loading conditions
+    Public BoringIndex As Integer 'Criteria used to choose boring layers (Excavation= 1; Standard Index= 0)
+    Public SPTindex As Integer      'index of SPT test
+    Public Auto_Redesign_Supports As Boolean  'True if automatic redesing applies
+    Public Auto_SoilKp As Boolean           'True if automatic soil Kp is applied; False if Kp is directly given
+    Public Auto_SoilKp_Caquot As Boolean           'True if Caquot assumptions are considered
+    Public Auto_SoikKo_Paratie As Boolean          'True if Paratie is used and direct At-rest soil pressure condition is used for unsupported analysis
+    Public STAT_nITER As Integer        'Number of iterations for STR
+    Public STAT_Confidence As Double    '% probability of failure
+    Public STAT_Use As Boolean          'True if STR analysis is applied instead of conventional analysis
+    Public STAT_AutoSTRconfidence As Boolean 'True if auto STR analysis is applied
+    Public IsCalculated As Boolean      'True if at least one stage has bee analyzed
+    Public STRmax As Double             'maximum available MC value
+    Public ControlESP As Boolean        'True if esp is considered
+    Public UseSoilBonds As Boolean      'If true than anchor bonds are soil bonds
+    Public TabContainer As TabPage      'Viewer Tab page
+    Public SizeStandard As Integer            'Steel Shape Standard 0= USA; 1= Canada; 2=Italy
+    Public CopyParatieDirectory As Boolean 'True if the Analysis directory of Paratie is copied
+    Public UpdateBitmapsNow As Boolean  'Update bitmaps immediately after reading inputs parameters of section
+    Public UpdateDetectionPathsNow As Boolean 'Update Paths only once after overall initialization of design sections
+    Public StackDiagramsTypeL As Integer 'Set stacking for left diagram
+    Public StackDiagramsTypeR As Integer 'Set stacking for right diagram
+    Public LinkToDesignSection As Boolean  'True if a connection is made between sections
+    Public LinkIndex As Integer            'The index of the section linked to current section
+    Public IncludeInReport As Boolean       'True if the section is included in report
+    Public UseLoadCombination As Boolean    'True if load combinations will be used
+    Public LoadCombinationIndex As Integer 'The index of the load combination
+    Public OptionSolveUntilStage As Boolean 'True if calculations are solved until a certain stage index
+    Public OptionSolveUntilStageNumber As Integer 'The stage number (original one as defined in table)
+    Public DoNotPerformStructuralDesign As Boolean 'True if the section will bot be designed structurally
+    Public ExamineHighSeismicReinfRequire As Boolean 'True if high seismic reinforcement is required
+    Public Crack_AllowWidth_ShortTerm As Double 'This is the allowable crack width for short-term loads
+    Public Crack_AllowWidth_LongTerm As Double  'This is the allowable crack width for long-term loads
+    Public UseCustomLineMode As Boolean        'True if the section uses custom line mode
+    '******really important variables a GWT calculations for each design section; their values are dependent on the design section**********
+    Public UserDrivingSide As Boolean          'True if driving side of the plate is either: right side (commercial excavation) or left side (building excavation)
+    Public ProblemType As Integer              'Shows the problem type index; 0 excavation commercial; 1 excavation internal; 2 embankment
+    Public OptionNoTension As Boolean         'If a possibility of a no tension is examined
+    Public UseCustomResultAxisElevation As Boolean    'True if a custom axis elevation will be used; default is False
+    Public CustomAxisElevationDifference As Double   'The distance (in m) between the first point of the custom axis elevation and the first point of the stratigraphy line; default is 0
+    Public UpdateSuAtEveryStage As Boolean              'True if soils with active state are updated at every stage based on initial Su profile
+    Public FmaxComp As Double
+    Public RmaxComp As Double
+    Public FmaxTension As Double
+    Public RmaxTension As Double
+    Public RATmaxTension As Double
+    Public RATmaxCompression As Double
+    Public iCritComp As Integer
+    Public iCritTen As Integer
+    Public RmaxComp_PY As Double
+    Public YmaxComp_PY As Double
+    Public RallComp_PY As Double
+    Public YallComp_PY As Double
+    Public FSslope As Double
+    Public TorqueFactorProfile As Integer 'Torque factor profile type (used in helical analysis)
+    Public PerformTorqueAnalysis As Boolean 'True if a torque analysis is performed (helical piles)
+    Public CPTindex As Integer      'index of CPT
+    Public systematicFEMmodel As systematicFEMmodel3D
+
+    'Viewing Information************************************************
+    Public ViewY As Double 'xyz corresponding to top-left angle of bitmap
+    Public PileCapPileSummary As MOD_HelicalPileResults.FootingPileSummary 'Summary of critical values for piles supporting the cap
+
+    'ModelType
+    Public ModelType As Integer 'Shows the type of model type; 0= p-y curves; 1= FEM modeling
+    ''' <summary>
+    ''' ModelType holds one of these two values.
+    ''' </summary>
+    Public Const ModelType_PY As Integer = 0
+    Public Const ModelType_FEM As Integer = 1
+
+    Public OptUseDistributionSurchargeApproachLEM As Integer 'Option to use the forces calculated either before angle based on 10deg approach (0); or after angle based on strip approach (1); or based on strip approach weighted by the angle (2)
+    Public FEMenableK0Conditions As Boolean
+End Class
+
+
+Sub ReadHelicalSectionsFromXML(ByRef xL As Xml.XmlNode, ByRef H() As MOD_Helical.Helical_Anchor)
+
+    Dim i As Integer
+    Dim j As Integer
+    Dim k As Integer
+    Dim sh As String
+
+    H = Nothing
+
+    For Each dumID As Xml.XmlNode In xL.ChildNodes
+        sh = dumID.LocalName
+        Select Case sh
+            Case Is = "Number"
+                j = CInt(dumID.InnerText)
+                ' Number is an upper bound here too, so j+1 slots are created. It must precede the
+                ' HelicalSection elements because H starts as Nothing.
+                ReDim H(j)
+            Case Is = "HelicalSection"
+                ' IDs index straight into the array, so an ID above Number throws and an ID that
+                ' never appears leaves that slot Nothing.
+                i = CInt(dumID.Attributes("ID").InnerText)
+                H(i) = New MOD_Helical.Helical_Anchor()
+                ' k is not assigned in this method before being passed.
+                H(i).ReadFromXML(dumID, k)
+        End Select
+    Next
+
+End Sub
+
+Sub WriteAllDesignSectionsToXML(ByRef x As Xml.XmlWriter, ByRef D() As DesignSection, ByRef GENNAME As String)
+    Dim i As Integer
+    Dim j As Integer
+    x.WriteStartElement(GENNAME)
+    x.WriteAttributeString("ID", "ALL")
+
+    j = D.GetUpperBound(0)
+    ' The upper bound is written, not the count, and the readers ReDim straight to it. An empty
+    ' array writes -1, which ReDim turns back into an empty array.
+    x.WriteElementString("Number", CStr(j))
+    For i = 0 To j
+        D(i).WriteToXml(x, i)
+    Next
+
+
+    x.WriteEndElement()
+End Sub
+
+
+Sub ReadAllDesignSectionsFromXML(ByRef xL As Xml.XmlNode, ByRef D() As DesignSection)
+
+    Dim i As Integer
+    Dim j As Integer
+    Dim sh As String
+    D = Nothing
+    For Each dumID As Xml.XmlNode In xL.ChildNodes
+        sh = dumID.LocalName
+        Select Case sh
+            Case Is = "Number"
+                j = CInt(dumID.InnerText)
+                ' Number holds the upper bound written by WriteAllDesignSectionsToXML, so ReDim
+                ' D(j) gives j+1 slots. With three sections the file says 2 and D(0) to D(2) are
+                ' created. This element must come before any DesignSection element, because D is
+                ' Nothing until here.
+                ReDim D(j)
+            Case Is = "DesignSection"
+                i = CInt(dumID.Attributes("ID").InnerText)
+                D(i) = New DesignSection()
+                D(i).ReadFromXML(dumID)
+                Try
+                    ' Load calculation failures are swallowed so the section is still kept. Loads
+                    ' are computed before the support types below are changed.
+                    D(i).CalculateAllLoads()
+                Catch ex As Exception
+
+                End Try
+
+        End Select
+    Next
+
+    If VersionNonHelical = True Then 'version non helical
+        ' With helicals enabled, sections keep their supports exactly as read.
+        If VersionEnableHelicals = True Then Exit Sub
+
+        ' Every index up to Number must have been filled by a DesignSection element, otherwise
+        ' D(i) is Nothing here. A file without a Number element leaves D as Nothing and fails on
+        ' GetUpperBound.
+        For i = 0 To D.GetUpperBound(0)
+            For j = 0 To D(i).Supports.Count - 1
+                ' Otherwise every helical support is converted to a drilled pile, and non-helical
+                ' supports are left untouched.
+                If D(i).Supports(j).IsHelical Then
+                    D(i).Supports(j).MyPile.GeneralType = Pile_Types.Drilled_Pile
+                End If
+            Next
+        Next
+        Exit Sub
+    End If
+
+
+    ' Every non-helical support becomes a reinforced concrete pile with index 0, and its plate
+    ' positions are regenerated after the type change.
+    For i = 0 To D.GetUpperBound(0)
+        For j = 0 To D(i).Supports.Count - 1
+            If Not D(i).Supports(j).IsHelical Then
+                D(i).Supports(j).MyPile.GeneralType = Pile_Types.Reinforced_Concrete
+                D(i).Supports(j).MyPile.Index = 0
+                D(i).Supports(j).MyPile.GeneratePlatePositions(True)
+            End If
+        Next
+    Next
+
+End Sub
+Sub SaveXMLFileProject(ByVal myFile1 As String)
+    Try
+        ' Errors from deleting, such as a missing file, are ignored.
+        My.Computer.FileSystem.DeleteFile(myFile1)
+    Catch ex As Exception
+
+    End Try
+
+    Dim xWriter As Xml.XmlTextWriter = New Xml.XmlTextWriter(myFile1, System.Text.UTF8Encoding.UTF8)
+    ' True writes standalone="yes" in the XML declaration.
+    xWriter.WriteStartDocument(True)
+    MOD_DesignSection.WriteProjectToXML(xWriter)
+    With xWriter
+        .WriteEndDocument()
+        ' Close flushes buffered output and releases the file.
+        .Close()
+    End With
+
+End Sub
+
+Public Function ReturnXmlNodeList(ByVal Xdoc As String, ByVal Path As String) As Xml.XmlNodeList 'this function accepts an input XML file and a path (xpath), finds the node of the path, and returns the value
+    Dim xl2 As Xml.XmlNodeList
+    Dim xDocx As Xml.XmlDocument = New Xml.XmlDocument()
+    ' Load throws on a missing file or malformed XML. A path that matches nothing returns an empty
+    ' list.
+    xDocx.Load(Xdoc)
+    xl2 = xDocx.SelectNodes(Path)
+
+    Return xl2
+End Function
+Public Function ReturnXmlNodeList(ByVal Xdoc As String, ByVal Path As String, ByVal ReturnAttribute As String, ByRef AttributeVal As String) As Xml.XmlNodeList 'this function accepts an input XML file and a path (xpath), finds the node of the path, and returns the value of the associated attribute
+    Dim DOC_Temp As New Xml.XmlDocument
+    Dim DOC_Y As New Xml.XmlDocument
+    DOC_Y.Load(Xdoc)
+    Dim xl3 As Xml.XmlNodeList = DOC_Y.SelectNodes(Path)
+    Dim xNTT As Xml.XmlNode
+
+    DOC_Temp.Load(Xdoc)
+    ' The attribute is taken from the first matching node only, even when the path matches
+    ' several. AttributeVal is "" when nothing matches or the attribute is absent.
+    xNTT = DOC_Y.SelectSingleNode(Path)
+    If xNTT IsNot Nothing Then
+        If xNTT.Attributes(ReturnAttribute) IsNot Nothing Then
+            AttributeVal = xNTT.Attributes(ReturnAttribute).Value
+        Else
+            AttributeVal = ""
+        End If
+    Else
+        AttributeVal = ""
+    End If
+
+    Return xl3
+End Function
+Function FileToString(ByRef MyFileToOpen As String, ByRef nFile As Integer) As String 'this function opens an external file and returns its content as string
+    Dim myStrFile As String
+    Dim sLine As String
+    If My.Computer.FileSystem.FileExists(MyFileToOpen) = True Then
+        Try
+            ' nFile is a file number chosen by the caller. If opening fails, for example because
+            ' that number is still open, it is closed and the open is retried once; a second
+            ' failure propagates.
+            FileOpen(nFile, MyFileToOpen, OpenMode.Input)
+        Catch ex As Exception
+            FileClose(nFile)
+            FileOpen(nFile, MyFileToOpen, OpenMode.Input)
+        End Try
+
+        Do Until EOF(nFile)
+
+            sLine = LineInput(nFile)
+            ' Every line gets vbNewLine appended, so the result ends with a line break even when
+            ' the file does not, and all line endings become CR LF.
+            myStrFile = myStrFile & sLine & vbNewLine
+
+        Loop
+
+        Try
+            FileClose(nFile)
+        Catch ex As Exception
+
+        End Try
+
+
+    End If
+    ' A missing or empty file leaves the result unassigned, so the function returns Nothing rather
+    ' than an empty string.
+    If myStrFile <> "" Then
+        FileToString = myStrFile
+    End If
+
+End Function
+
+
+Public Sub CheckASloadCombOldVersion(ByRef v1 As Double)
+    'This function checks under load combinations ASD for soilcode index of 36 and 37 to convert this to 39 and 40
+    If v1 > 24000208 Then Exit Sub 'there was no suitable converted index prior this version
+
+    Dim D As MOD_DesignSection.DesignSection() = MOD_3D_Project.Project3D.DesignSections
+    Dim LOA As MOD_StageClass.Stage()
+
+
+    Dim i As Integer
+    Dim j As Integer
+
+    ' Every section must have a Stages array, otherwise LOA.Length throws.
+    For i = 0 To D.Length - 1
+        LOA = D(i).Stages
+        For j = 0 To LOA.Length - 1
+            With LOA(j)
+                If .SoilCode_Index = 36 Then
+                    .SoilCode_Index = 39
+                End If
+                ' The two checks cannot chain, since 36 becomes 39 rather than 37, so each old
+                ' index maps exactly once.
+                If .SoilCode_Index = 37 Then
+                    .SoilCode_Index = 40
+                End If
+            End With
+        Next
+    Next
+
+End Sub
+Sub GenerateGridFromString(ByRef D As DataGridView, ByRef S As String(,), ByRef UpdateHeader As Boolean)
+    ' S is indexed (column, row). Row 0 holds the headings and column 0 the row labels, so the
+    ' upper bounds equal the number of data columns and rows. For S(3, 5) the grid gets 3 columns
+    ' and 5 rows.
+    Dim nColumn As Integer = S.GetUpperBound(0)
+    Dim nRow As Integer = S.GetUpperBound(1)
+    Dim i As Integer
+
+    Dim j As Integer
+    Dim sRowIndex As Integer
+    D.Rows.Clear()
+
+    If UpdateHeader Then
+        D.Columns.Clear()
+
+        For i = 0 To nColumn - 1 'first column is the y column
+            ' Grid column i shows S column i+1, which skips the label column.
+            D.Columns.Add("col" & CStr(i), S(i + 1, 0)) 'first cell is the column heading for the second column
+            D.Columns.Item(i).Width = 60
+            D.Columns(i).ReadOnly = True
+            D.Columns(i).SortMode = DataGridViewColumnSortMode.NotSortable
+        Next
+
+    End If
+
+    ' Rows.Add throws when the count is below 1, so S needs at least one data row. Without
+    ' UpdateHeader the grid must already have nColumn columns.
+    D.Rows.Add(nRow)
+    ' Turning off user rows after adding also removes the blank new-row line.
+    D.AllowUserToAddRows = False
+    D.AllowUserToDeleteRows = False
+
+    For i = 1 To nRow
+        sRowIndex = i - 1
+        D.Rows(sRowIndex).HeaderCell.Value = S(0, i)
+        For j = 1 To nColumn
+            D.Item(j - 1, sRowIndex).Value = S(j, i)
+        Next
+    Next
+
+End Sub
+
+Sub GenerateGridFromString(ByRef D As DataGridView, ByRef S As String(,), ByRef UpdateHeader As Boolean, ByVal OptNumberHeaderRow As Boolean)
+    ' This overload shows column 0 as a normal column and numbers the row headers from 1, so S(3,
+    ' 5) gives 4 columns and 5 rows.
+    Dim nColumn As Integer = S.GetUpperBound(0)
+    Dim nRow As Integer = S.GetUpperBound(1)
+    Dim i As Integer
+
+    Dim j As Integer
+    Dim sRowIndex As Integer
+    D.Rows.Clear()
+
+    If UpdateHeader Then
+        D.Columns.Clear()
+
+        For i = 0 To nColumn 'first column is the y column
+            D.Columns.Add("col" & CStr(i), S(i, 0)) 'first cell is the column heading for the second column
+            D.Columns.Item(i).Width = 60
+            D.Columns(i).ReadOnly = True
+            D.Columns(i).SortMode = DataGridViewColumnSortMode.NotSortable
+        Next
+
+    End If
+
+    D.Rows.Add(nRow)
+    D.AllowUserToAddRows = False
+    D.AllowUserToDeleteRows = False
+
+    For i = 1 To nRow
+        sRowIndex = i - 1
+        D.Rows(sRowIndex).HeaderCell.Value = i
+        For j = 0 To nColumn
+            D.Item(j, sRowIndex).Value = S(j, i)
+        Next
+    Next
+
+    D.RowHeadersWidth = 100
+End Sub
+
+Sub ExamineTemporaryFileDirectory()
+    Dim SavePath As String
+    Dim FullpathCommon As String
+    Dim B_dir As String = "Backup\" 'backup directory
+    Dim S_dir As String = "ScratchFiles\" 'scratch directory
+    Dim R_dir As String = "calcReport\" 'report directory
+    Dim RX_dir As String = "calcReport\" 'xml report directory
+    Dim SE_dir As String = "Settings\" 'settings
+    Dim DE_dir As String = "Default\" 'Default setting Directory
+    Dim GMSH_dir As String = "GMSH" 'GMSH directory
+    Dim Pysi4e_dir As String = "pyanalysis\" 'pySi4e directory
+    Dim Lib_dir As String = "lib\"
+    Dim CLO_dir As String = "Cloud"
+
+    Try
+        ' Every folder below is built by plain concatenation, so TemporaryFilesDirectory must end
+        ' with a backslash. CreateDirectory also creates missing parent folders.
+        SavePath = MOD_ScratchWriter.GetDeepEXDocumentsFolder() & "\" 'finds documents path ending with backslash \ (for win7)
+        FullpathCommon = SavePath & TemporaryFilesDirectory 'This is the main directory with files which do not contain version
+        FullTemporaryFilesDirectory = FullpathCommon 'Save variable
+        B_dir = FullpathCommon & B_dir 'full backup directory
+        R_dir = FullpathCommon & R_dir 'full report directory
+        S_dir = FullpathCommon & S_dir ' full scratch directory
+        ' The XML report folder is the same folder as the routine report folder.
+        RX_dir = FullpathCommon & RX_dir 'full xml report directory
+        SE_dir = FullpathCommon & SE_dir 'full settings directory
+        DE_dir = FullpathCommon & DE_dir
+        ' GMSH and Cloud carry no trailing backslash, unlike the others. Cloud gets one added when
+        ' stored below, GMSHdirectory does not.
+        GMSH_dir = FullpathCommon & GMSH_dir
+        Pysi4e_dir = FullpathCommon & Pysi4e_dir 'pySi4e
+        Lib_dir = FullpathCommon & Lib_dir
+        CLO_dir = FullpathCommon & CLO_dir
+
+        'first main directory
+
+        If Not My.Computer.FileSystem.DirectoryExists(FullpathCommon) Then
+            My.Computer.FileSystem.CreateDirectory(FullpathCommon)
+            SavePath = SavePath
+        End If
+
+        'backup
+        If Not My.Computer.FileSystem.DirectoryExists(B_dir) Then
+            My.Computer.FileSystem.CreateDirectory(B_dir)
+            SavePath = SavePath
+        End If
+
+        'create report directory (used for routine reports)
+        If Not My.Computer.FileSystem.DirectoryExists(R_dir) Then
+            My.Computer.FileSystem.CreateDirectory(R_dir)
+            SavePath = SavePath
+        End If
+
+        'create Settings Directory
+        If Not My.Computer.FileSystem.DirectoryExists(SE_dir) Then
+            My.Computer.FileSystem.CreateDirectory(SE_dir)
+            SavePath = SavePath
+        End If
+        'create Settings Directory
+        If Not My.Computer.FileSystem.DirectoryExists(DE_dir) Then
+            My.Computer.FileSystem.CreateDirectory(DE_dir)
+            SavePath = SavePath
+        End If
+
+        'create GMSH directory
+        If Not My.Computer.FileSystem.DirectoryExists(GMSH_dir) Then
+            My.Computer.FileSystem.CreateDirectory(GMSH_dir)
+        End If
+
+        'create PySi4e main directory
+        If Not My.Computer.FileSystem.DirectoryExists(Pysi4e_dir) Then
+            My.Computer.FileSystem.CreateDirectory(Pysi4e_dir)
+        End If
+
+        'create scratch file directory
+        If Not My.Computer.FileSystem.DirectoryExists(S_dir) Then
+            My.Computer.FileSystem.CreateDirectory(S_dir)
+            ' The scratch writer gets the folder whether it was just created or already existed.
+            MOD_ScratchWriter.MyScratch.DestinationFolder = S_dir
+            SavePath = SavePath
+        Else
+            MOD_ScratchWriter.MyScratch.DestinationFolder = S_dir
+        End If
+
+        'create Lib Directory
+        If Not My.Computer.FileSystem.DirectoryExists(Lib_dir) Then
+            My.Computer.FileSystem.CreateDirectory(Lib_dir)
+            ' tcl8.6 and init.tcl are set up only when lib itself is new. A lib folder that
+            ' already exists is not checked for them.
+            Lib_dir += "tcl8.6\"
+            My.Computer.FileSystem.CreateDirectory(Lib_dir)
+            Dim InitFileparentFolder As String = ParentDirectory & "lib\tcl8.6\init.tcl"
+            Dim InitfileDest As String = Lib_dir & "init.tcl"
+
+            ' A failed copy, for example when the installed init.tcl is absent, jumps to the
+            ' handler. The Cloud folder is then not created and the directory variables below are
+            ' not assigned.
+            My.Computer.FileSystem.CopyFile(InitFileparentFolder, InitfileDest)
+
+        End If
+
+        If Not My.Computer.FileSystem.DirectoryExists(CLO_dir) Then
+            My.Computer.FileSystem.CreateDirectory(CLO_dir)
+        End If
+
+        BackUp_Directory = B_dir
+        XMLcalcDirectory = RX_dir
+        GMSHdirectory = GMSH_dir
+        OpenSeesDIR = Pysi4e_dir
+        graphics3dDIR = FullpathCommon
+        DXremoteCheck.GeneralDirectory = CLO_dir & "\"
+
+
+    Catch ex As Exception
+        ' Any failure stops the remaining folder creation, and the directory variables keep their
+        ' earlier values.
+        MsgBox("Error with temporary directory" & vbNewLine & ex.ToString, MsgBoxStyle.OkOnly, MyProgName & ": Error")
+    End Try
+    '/TemporaryFiles/ScratchFiles
+End Sub
+
+Sub CopyDefaultSettingsToDocFolder()
+    Dim sCadm As String
+    Dim sPath As String
+
+    ' The copy in the Settings folder is preferred once it exists and is never overwritten, so
+    ' user edits survive.
+    sPath = FullTemporaryFilesDirectory & "Settings\Default.xml"
+
+    'path of XML files
+    settingsPath = ParentDirectory & "TXTdata\Default.xml"
+
+    ' settingsPath still points to the installed file if the copy below fails.
+    If Not My.Computer.FileSystem.FileExists(sPath) Then
+        Try
+            sCadm = ParentDirectory & "TXTdata\Default.xml"
+            My.Computer.FileSystem.CopyFile(sCadm, sPath)
+            settingsPath = sPath
+        Catch ex As Exception
+
+        End Try
+    Else
+        settingsPath = sPath
+    End If
+
+End Sub
+Sub GetFirstCountrySettings(ByVal CountryCase As Integer, ByRef OptModifyUnits As Boolean)
+    ' Countries other than -1 and 0 keep unit case 2. Case -1 leaves units untouched because
+    ' UnitCase stays below 1. Values outside -1 to 13 keep soil code 0 and no steel standard.
+    Dim UnitCase As Integer = 2     'Units Case (1) Metric; (2) USA
+    Dim SoilCase As Integer = 0     'soil code: (-1) Any other ; (0= USA AISC;  1= Canada; 2= ArmeAuguste; 3= Germany; 4=France; 5=Spain; 
+    '6=Taiwan; 7=FHWA USA Code; 8= Italy CNR (Consiglio Nazionale delle Ricerche); 9= Canada OFFSHORE; 10 JTG3362; 11= TRB)
+    Dim SteelCase As Integer = -1   'steel design case: (0) USA AISC LRFD, (1) USA AISCASD, (2) Canada, (3)Italy, (4) Eurocode (not completed)
+    Dim PC As Boolean = True
+    'Take the following actions based on code type:
+
+    MOD_SteelBeams.ReadCanadianSteelMemberDatabase = False
+
+    'carry modifications
+    Select Case CountryCase
+        Case Is = -1
+            'this is any other countru
+            SoilCase = -1
+            UnitCase = -1
+        Case Is = 0
+            UnitCase = 1
+            SoilCase = 10
+            SteelCase = 1
+
+        Case Is = 1
+            'Canada
+            SoilCase = 10
+            SteelCase = 1
+            MOD_SteelBeams.ReadCanadianSteelMemberDatabase = True
+
+        Case Is = 2
+            SoilCase = 0
+            SteelCase = 2
+            PC = True
+            '=============================================================
+        Case Is = 3
+            SoilCase = 6
+            SteelCase = 2
+            PC = True
+
+        Case Is = 4
+            SoilCase = 7
+            SteelCase = 2
+            PC = True
+        Case Is = 5
+            SoilCase = 3
+            SteelCase = 2
+            PC = True
+
+        Case Is = 6
+            SoilCase = 9
+            SteelCase = 2
+            PC = True
+
+        Case Is = 7
+            SoilCase = 5
+            SteelCase = 2
+        Case Is = 8
+            SoilCase = 8
+            SteelCase = 2
+        Case Is = 9
+            SoilCase = 5
+            SteelCase = 3
+        Case Is = 10
+            SoilCase = 5
+            SteelCase = 4
+        Case Is = 11 ' TRB
+            SoilCase = 11 'TRB
+            SteelCase = 5
+        Case Is = 12
+            SoilCase = 12
+            SteelCase = 3
+        Case Is = 13
+            SoilCase = 13
+            SteelCase = 2
+    End Select
+
+    If OptModifyUnits = True Then
+        If UnitCase > 0 Then
+            If MOD_3D_Project.GeneralInfo().UnitSystem <> UnitCase Then
+                ' Unit cases are 1-based here but passed zero-based, and conversion runs only when
+                ' the target differs from the current system. For UnitCase 1 against current
+                ' system 2, the call converts from 1 to 0.
+                ModifyUnitsNew(MOD_3D_Project.GeneralInfo().UnitSystem - 1, UnitCase - 1, UnitConvert, True, MOD_3D_Project.DesignSections, True)
+            End If
+
+        End If
+    End If
+
+    ' -1 skips applying a code, leaving the sections' code settings as they are.
+    If SoilCase >= 0 Then
+        Dim D1 As MOD_SoilCodes.GeneralCodeMode = MOD_SoilCodes.GeneralCodeModes(SoilCase)
+        D1.PassCodeSettings(MOD_3D_Project.DesignSections, PC, MOD_SoilCodes.GeneralCodeModes(SoilCase))
+    End If
+
+    ' -1 leaves each section's SizeStandard unchanged.
+    If SteelCase >= 0 Then
+        For i As Integer = 0 To MOD_3D_Project.DesignSections.GetUpperBound(0)
+            MOD_3D_Project.DesignSections(i).SizeStandard = SteelCase
+        Next
+    End If
+
+    ' The rebar tables are built after any unit change, so they follow the final unit system.
+    MOD_Concrete.SetUpUSrebars(MOD_Concrete.Rebars, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
+    MOD_Concrete.SetUpMETRICrebars(MOD_Concrete.Rebars, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
+
+End Sub
+Sub WriteStringListToXML(ByRef x As Xml.XmlWriter, ByRef GenName As String, ByRef B As List(Of String), ByRef ID As String)
+    x.WriteStartElement(GenName)
+    x.WriteAttributeString("ID", ID)
+
+    Dim sz As Integer = B.Count - 1
+
+    ' Points holds the upper bound, -1 for an empty list, in which case no Point elements follow.
+    x.WriteElementString("Points", CStr(sz))
+    If sz < 0 Then
+        x.WriteEndElement() 'Element
+        Exit Sub
+    End If
+
+    For i As Integer = 0 To sz
+        x.WriteStartElement("Point")
+        x.WriteAttributeString("ID", CStr(i))
+        x.WriteElementString("Value", B(i))
+        x.WriteEndElement() 'Point
+    Next
+
+    x.WriteEndElement() 'Element
+
+End Sub
+Sub ReadStringListFromXML(ByRef xL As Xml.XmlNode, ByRef B As List(Of String))
+    ' B must already exist. It is emptied before reading, so earlier contents are lost.
+    B.Clear()
+    For Each dumID As Xml.XmlNode In xL.ChildNodes
+        Dim sh As String = dumID.LocalName
+        Select Case sh
+            Case Is = "Points"
+                Dim nPoints As Integer = CInt(dumID.InnerText)
+            Case Is = "Point"
+                ' Values are appended in document order, whatever the ID attribute says. A Point
+                ' with no Value adds nothing.
+                Dim ID As Integer = CInt(dumID.Attributes("ID").InnerText)
+                For Each dumCh2 As Xml.XmlNode In dumID.ChildNodes
+                    If dumCh2.LocalName = "Value" Then
+                        Dim myString As String = dumCh2.InnerText
+                        B.Add(myString)
+                    End If
+                Next
+        End Select
+    Next
+
+End Sub
+
+End Module

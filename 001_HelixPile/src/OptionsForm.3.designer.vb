@@ -1,0 +1,4 @@
+Partial Friend Class OptionsForm
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,4 @@
+Partial Class OptionsForm
+    Inherits System.Windows.Forms.Form
+
+End Class

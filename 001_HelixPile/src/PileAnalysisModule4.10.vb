@@ -1,0 +1,400 @@
+Partial Module PileAnalysisModule4
+    Partial Public Class PileAnalyzer
+
+        Public Sub PassWaveResultsToHelicalPileResultsStopAtVerticalStressGreaterThanZero(ByRef Stage As Integer, ByRef WaveDynamicResults As PileResultCopier.PileAnalysis, ByRef Taz As DeformationPlotHelpers.PileRecord, ByRef tw0 As Double, ByVal AutoFindTawo As Boolean, ByRef tawo As Double)
+
+            Dim coun As Integer
+
+            For coun = 0 To WaveDynamicResults.StageResults(Stage).ShearStressX.GetUpperBound(0)
+                WaveDynamicResults.StageResults(Stage).ShearStressX(coun) = 0
+                WaveDynamicResults.StageResults(Stage).ShearStressY(coun) = 0
+            Next
+
+
+            If AutoFindTawo = False Then
+
+                For coun = 0 To WaveDynamicResults.StageResults(Stage).ShearStressX.GetUpperBound(0)
+
+
+                    If WaveDynamicResults.StageResults(Stage).SVeff(coun) > 0 Then
+                        WaveDynamicResults.StageResults(Stage).ShearStressX(coun) = 0
+                        WaveDynamicResults.StageResults(Stage).ShearStressY(coun) = 0
+                        Exit For
+                    End If
+
+                    Dim TawEff As Double
+
+                    If WaveDynamicResults.StageResults(Stage).ZCoord(coun) <= Taz.Depth = True And WaveDynamicResults.StageResults(Stage).ZCoord(coun) >= Taz.Spacing = True Then
+
+                        TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StageResults(Stage).ZCoord(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
+                        WaveDynamicResults.StageResults(Stage).ShearStressX(coun) += WaveDynamicResults.StageResults(Stage).AreaX(coun) * TawEff * Math.Cos(tw0)
+                        WaveDynamicResults.StageResults(Stage).ShearStressY(coun) += WaveDynamicResults.StageResults(Stage).AreaY(coun) * TawEff * Math.Sin(tw0)
+
+                    ElseIf WaveDynamicResults.StageResults(Stage).ZCoord(coun) < Taz.Spacing = True And WaveDynamicResults.StageResults(Stage).ZCoord(coun) >= Taz.Height = True Then
+
+                        TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StageResults(Stage).ZCoord(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
+                        WaveDynamicResults.StageResults(Stage).ShearStressX(coun) += WaveDynamicResults.StageResults(Stage).AreaX(coun) * TawEff * Math.Cos(tw0)
+                        WaveDynamicResults.StageResults(Stage).ShearStressY(coun) += WaveDynamicResults.StageResults(Stage).AreaY(coun) * TawEff * Math.Sin(tw0)
+
+                    Else
+
+                    End If
+
+
+                Next
+
+            Else
+
+                For coun = 0 To WaveDynamicResults.StageResults(Stage).ShearStressX.GetUpperBound(0)
+
+                    If WaveDynamicResults.StageResults(Stage).SVeff(coun) > 0 Then
+                        WaveDynamicResults.StageResults(Stage).ShearStressX(coun) = 0
+                        WaveDynamicResults.StageResults(Stage).ShearStressY(coun) = 0
+                        Exit For
+                    End If
+
+
+                    Dim TawEff As Double
+
+                    If WaveDynamicResults.StageResults(Stage).ZCoord(coun) <= tawo Then
+
+                        If WaveDynamicResults.StageResults(Stage).ZCoord(coun) <= Taz.Depth = True And WaveDynamicResults.StageResults(Stage).ZCoord(coun) >= Taz.Spacing = True Then
+
+                            TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StageResults(Stage).ZCoord(coun), Taz.Spacing, Taz.Radius, Taz.Depth, 0)
+                            WaveDynamicResults.StageResults(Stage).ShearStressX(coun) += WaveDynamicResults.StageResults(Stage).AreaX(coun) * TawEff * Math.Cos(tw0)
+                            WaveDynamicResults.StageResults(Stage).ShearStressY(coun) += WaveDynamicResults.StageResults(Stage).AreaY(coun) * TawEff * Math.Sin(tw0)
+
+                        ElseIf WaveDynamicResults.StageResults(Stage).ZCoord(coun) < Taz.Spacing = True And WaveDynamicResults.StageResults(Stage).ZCoord(coun) >= Taz.Height = True Then
+
+                            TawEff = GeometryHelpers.Find_VALinBetweenX(WaveDynamicResults.StageResults(Stage).ZCoord(coun), Taz.Height, Taz.Thickness, Taz.Spacing, Taz.Radius)
+                            WaveDynamicResults.StageResults(Stage).ShearStressX(coun) += WaveDynamicResults.StageResults(Stage).AreaX(coun) * TawEff * Math.Cos(tw0)
+                            WaveDynamicResults.StageResults(Stage).ShearStressY(coun) += WaveDynamicResults.StageResults(Stage).AreaY(coun) * TawEff * Math.Sin(tw0)
+
+                        Else
+
+                        End If
+
+                    End If
+
+                Next
+
+            End If
+
+        End Sub
+        Public Shared Function GenerateWaveTrapLoadForLateralAnalysis(ByRef WaveGlobal As PileResultCopier.StressPoint, ByRef Piles As CodeTables.PileModel, ByRef lg As SummaryTableBuilder.DesignSection, ByRef Stage As Integer) As SummaryTableBuilder.LoadCalculator
+
+            Dim WaveLoads As New SummaryTableBuilder.LoadCalculator
+
+
+            If Piles.IsActive(Stage) = False Then
+
+                Return WaveLoads
+
+            End If
+
+
+            For i As Integer = 1 To WaveGlobal.ShearStressX.GetUpperBound(0)
+
+
+                Dim NewTrapLoad As New Loads.StagedLoad
+                NewTrapLoad.Type = ES_DistributedLoadType.trapezoidal
+                NewTrapLoad.ResetStages(lg.GetNumberOfStages)
+
+                If WaveGlobal.ShearStressX(i) = 0 = False Or WaveGlobal.ShearStressY(i) = 0 = False Or WaveGlobal.NormalStressX(i) = 0 = False Or WaveGlobal.NormalStressY(i) = 0 = False Then
+
+                    NewTrapLoad.IsActive(Stage) = True
+                    NewTrapLoad.name = "Stress Load on Node " & i
+                    NewTrapLoad.IsSameAllStages = False
+
+                    NewTrapLoad.Qxs(Stage) = WaveGlobal.ShearStressX(i - 1) + WaveGlobal.NormalStressX(i - 1)
+                    NewTrapLoad.Qxf(Stage) = WaveGlobal.ShearStressX(i) + WaveGlobal.NormalStressX(i)
+                    NewTrapLoad.Qys(Stage) = WaveGlobal.ShearStressY(i - 1) + WaveGlobal.NormalStressY(i - 1)
+                    NewTrapLoad.Qyf(Stage) = WaveGlobal.ShearStressY(i) + WaveGlobal.NormalStressY(i)
+
+                    Dim Lsi, Lfi As Double
+
+                    Lsi = DistanceBetweenStressNodes(0, i - 1, WaveGlobal)
+                    Lfi = DistanceBetweenStressNodes(0, i, WaveGlobal)
+
+                    GeometryHelpers.ArraySetVal(NewTrapLoad.Li, Lsi)
+                    GeometryHelpers.ArraySetVal(NewTrapLoad.Lf, Lfi)
+
+                    WaveLoads.Segments.Add(NewTrapLoad)
+
+                End If
+
+            Next
+
+            If IsNothing(WaveLoads.Segments) = False Then
+
+                WaveLoads.StageSegments.AddRange(WaveLoads.Segments)
+
+            End If
+
+            Return WaveLoads
+
+        End Function
+        Public Shared Function DistanceBetweenStressNodes(ByRef NodeStart As Integer, ByRef NodeEnd As Integer, ByRef WaveGlobal As PileResultCopier.StressPoint) As Double
+
+            Return Math.Sqrt((WaveGlobal.XCoord(NodeEnd) - WaveGlobal.XCoord(NodeStart)) ^ 2 + (WaveGlobal.YCoord(NodeEnd) - WaveGlobal.YCoord(NodeStart)) ^ 2 + (WaveGlobal.ZCoord(NodeEnd) - WaveGlobal.ZCoord(NodeStart)) ^ 2)
+
+        End Function
+
+        Public Shared Function ClearDistanceBetweenPilesForWaterFlow(ByRef Piles As CodeTables.PileModel, ByRef PileIndex As Integer, ByRef FootingPiles As List(Of FootingModule.FootingPile), ByRef _project As ProjectInfoHelper.ProjectInfo2, ByRef z0 As Double, ByRef ds As CountryLookup.ProjectModel) As Double
+
+            Dim ClearDistance, ClearDistanceDefault, PerpendicularDistance As Double
+            Dim CalcAttackingFlow As Boolean
+            ClearDistanceDefault = Piles.GetDiameterBasic(0, _project, ds.ExtraSettings, ds.NonHelicalSections)
+            ClearDistance = 999
+            CalcAttackingFlow = False
+
+            For i As Integer = 0 To FootingPiles.Count - 1 Step 1
+                If i <> PileIndex Then
+
+                    Dim OnLine As Boolean
+                    Dim x0, y0 As Double
+
+                    OnLine = GeometryHelpers.FindProjectionPointToLine(Piles.CoordY, Piles.CoordX, z0, FootingPiles(i).Element.X, FootingPiles(i).Element.Y, x0, y0)
+
+                    If OnLine = True Then
+
+                        PerpendicularDistance = Math.Sqrt((Piles.CoordX - x0) ^ 2 + (Piles.CoordY - y0) ^ 2)
+
+                        If PerpendicularDistance <= ClearDistanceDefault Then
+
+                            Dim ParallelDistance As Double
+                            ParallelDistance = Math.Sqrt((FootingPiles(i).Element.X - x0) ^ 2 + (FootingPiles(i).Element.Y - y0) ^ 2)
+
+                            If ParallelDistance < ClearDistance Then
+
+                                CalcAttackingFlow = True
+                                ClearDistance = ParallelDistance
+
+                            End If
+
+                        End If
+
+                    End If
+
+                End If
+            Next
+
+            If CalcAttackingFlow = True Then
+
+                Return ClearDistance
+
+            Else
+
+                Return 0
+
+            End If
+
+        End Function
+        Public Sub CalculateSupportCapacityDepthAnalysis(ByRef lel As List(Of EarthPressure.SoilLayer2), ByRef Piles As CodeTables.PileModel, ByRef EmbSTART As Double, ByRef EmbOffset As Double, ByRef Analize As PileResultCopier.PileAnalysis, ByRef MC As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef lg As SummaryTableBuilder.DesignSection, ByRef LC As Loads.LoadGroup, ByRef FrictionArt As Boolean, ByRef ds As CountryLookup.ProjectModel, ByRef WaveTrapLoadsForLateralAnalysis As SummaryTableBuilder.LoadCalculator, ByVal justcapacity As Boolean)
+
+            Dim LF As Double = Piles.Lfree
+            Dim Lstart As Double = 0
+            Dim EndDepth As Integer
+            Dim Otp As Double = Piles.Lfix
+
+            Dim H As Double = Math.Max((EmbSTART - LF), 0)
+
+            Analize.Sub_NY = Nothing
+            Analize.Sub_NPg = Nothing
+            Analize.Sub_NPq = Nothing
+            Analize.Sub_lt = Nothing
+
+            Dim RRPELIK(Piles.IsActive.GetUpperBound(0)) As FormulaFormatting.FractionBuilder
+
+            If CountryLookup.HelicalAnchors(Piles.Index).UseDifferentPlates = True Then
+
+                For i As Integer = 0 To CountryLookup.HelicalAnchors(Piles.Index).Helices.Count - 1 Step 1
+                    If i > 0 Then
+                        Lstart += CountryLookup.HelicalAnchors(Piles.Index).Helices(i).Spacing
+                    End If
+                Next
+
+            Else
+
+                Lstart = CountryLookup.HelicalAnchors(Piles.Index).Helices(0).Spacing * (CountryLookup.HelicalAnchors(Piles.Index).Nhelix - 1)
+
+            End If
+
+            Lstart += CountryLookup.HelicalAnchors(Piles.Index).InitialOffset
+
+            If CountryLookup.HelicalAnchors(Piles.Index).HasExternalPipe = True Or CountryLookup.HelicalAnchors(Piles.Index).HasExternalRC = True Then
+                Lstart += Piles.Lexternal
+            End If
+
+            H = Math.Max(H, Lstart)
+            Dim LastCheckedStage As Integer = Piles.IsActive.GetUpperBound(0)
+            Dim coun2 As Integer = -1
+
+            If MC(0).Settlement_UseForOptimization = True Then
+
+                For i As Double = Lstart To H Step EmbOffset
+
+                    Piles.Lfix = i
+                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
+
+                    coun2 += 1
+                    ReDim Preserve Analize.Sub_NY(coun2)
+                    ReDim Preserve Analize.Sub_NPg(coun2)
+                    ReDim Preserve Analize.Sub_NPq(coun2)
+                    ReDim Preserve Analize.Sub_WO(coun2)
+                    ReDim Preserve Analize.Sub_lt(coun2)
+
+                    Analize.Sub_lt(coun2) = LF + i
+                    Analize.Sub_NY(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
+                    Analize.Sub_NPg(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
+                    Analize.Sub_NPq(coun2) = GeometryHelpers.Array_FindMin(Analize.StageNPq)
+                    Analize.Sub_WO(coun2) = GeometryHelpers.Array_FindMin(Analize.StageWO)
+
+                    Call PerformSettlementAnalysis(lel, Piles, lg, MC, Analize, justcapacity, ds)
+
+                    SettlementAnalysis_PassCriticalValuesToDS(Analize, MC)
+                    SetStressRatios_PYresponseList(lg, Analize, LC)
+
+                    Dim MyTemp As Double = 0
+
+                    If PYresponseList_CriticalPallGEO(lg, MyTemp, Analize, LC) = True Then
+                        Analize.Sub_NY(coun2) = Math.Min(Analize.Sub_NY(coun2), MyTemp)
+                    Else
+
+                    End If
+
+                Next
+
+                EndDepth = Analize.Sub_lt.GetUpperBound(0)
+
+                If Analize.Sub_lt(EndDepth) < H Then
+
+                    Piles.Lfix = Otp
+
+                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
+
+                    coun2 += 1
+                    ReDim Preserve Analize.Sub_NY(coun2)
+                    ReDim Preserve Analize.Sub_NPg(coun2)
+                    ReDim Preserve Analize.Sub_NPq(coun2)
+                    ReDim Preserve Analize.Sub_WO(coun2)
+                    ReDim Preserve Analize.Sub_lt(coun2)
+
+                    Analize.Sub_lt(coun2) = Otp
+                    Analize.Sub_NY(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
+                    Analize.Sub_NPg(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
+                    Analize.Sub_NPq(coun2) = GeometryHelpers.Array_FindMin(Analize.StageNPq)
+                    Analize.Sub_WO(coun2) = GeometryHelpers.Array_FindMin(Analize.StageWO)
+
+                    Call PerformSettlementAnalysis(lel, Piles, lg, MC, Analize, justcapacity, ds)
+
+                    SettlementAnalysis_PassCriticalValuesToDS(Analize, MC)
+                    SetStressRatios_PYresponseList(lg, Analize, LC)
+
+                    Dim MyTemp As Double = 0
+
+                    If PYresponseList_CriticalPallGEO(lg, MyTemp, Analize, LC) = True Then
+                        Analize.Sub_NY(coun2) = Math.Min(Analize.Sub_NY(coun2), MyTemp)
+                    Else
+
+                    End If
+
+                End If
+
+
+            Else
+
+                For i As Double = Lstart To H Step EmbOffset
+
+                    Piles.Lfix = i
+                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
+
+                    coun2 += 1
+                    ReDim Preserve Analize.Sub_NY(coun2)
+                    ReDim Preserve Analize.Sub_NPg(coun2)
+                    ReDim Preserve Analize.Sub_NPq(coun2)
+                    ReDim Preserve Analize.Sub_WO(coun2)
+                    ReDim Preserve Analize.Sub_lt(coun2)
+
+                    Analize.Sub_lt(coun2) = LF + i
+                    Analize.Sub_NY(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
+                    Analize.Sub_NPg(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
+                    Analize.Sub_NPq(coun2) = GeometryHelpers.Array_FindMin(Analize.StageNPq)
+                    Analize.Sub_WO(coun2) = GeometryHelpers.Array_FindMin(Analize.StageWO)
+
+                Next
+
+                EndDepth = Analize.Sub_lt.GetUpperBound(0)
+
+                If Analize.Sub_lt(EndDepth) < H Then
+
+                    Piles.Lfix = Otp
+
+                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, RRPELIK, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
+
+                    coun2 += 1
+                    ReDim Preserve Analize.Sub_NY(coun2)
+                    ReDim Preserve Analize.Sub_NPg(coun2)
+                    ReDim Preserve Analize.Sub_NPq(coun2)
+                    ReDim Preserve Analize.Sub_WO(coun2)
+                    ReDim Preserve Analize.Sub_lt(coun2)
+
+                    Analize.Sub_lt(coun2) = Otp
+                    Analize.Sub_NY(coun2) = GeometryHelpers.Array_FindMin(Analize.PallGEO)
+                    Analize.Sub_NPg(coun2) = GeometryHelpers.Array_FindMin(Analize.PultGEO)
+                    Analize.Sub_NPq(coun2) = GeometryHelpers.Array_FindMin(Analize.StageNPq)
+                    Analize.Sub_WO(coun2) = GeometryHelpers.Array_FindMin(Analize.StageWO)
+
+                End If
+
+
+            End If
+
+            'Maximum Compressive needed Stress
+
+            Dim NeedAxial, NeedShear As Double
+
+            NeedAxial = GeometryHelpers.Array_FindMax(LC.AxialPrimary)
+            NeedShear = GeometryHelpers.Array_FindMin(LC.AxialSecondary)
+
+            Dim BoringPass As Integer = -1
+
+            AddTrapezoidalAxialLoadsToRequiredAxial(BoringPass, lg, WaveTrapLoadsForLateralAnalysis, NeedAxial, NeedShear)
+
+
+            If NeedAxial < 0 Then
+                NeedAxial = 0
+            End If
+
+            If NeedShear > 0 Then
+                NeedShear = 0
+            Else
+                NeedShear = Math.Abs(NeedShear)
+            End If
+
+            BoringPass = EndDepth
+
+            For i As Integer = 0 To BoringPass
+
+                If Analize.Sub_NY(i) >= NeedAxial = True And Analize.Sub_NPq(i) >= NeedShear = True Then
+
+                    Piles.Lfix = Analize.Sub_lt(i) - LF
+
+                    Call CalculateCapacitiesBase(ds, lg, CountryLookup.HelicalAnchors, ds.Borings(lg.BoringIndex), lel, Analize.MyXML, Piles, Analize, LastCheckedStage, MC, FrictionArt, justcapacity, Nothing, Nothing, True)
+
+                    If GeometryHelpers.Array_FindMin(Analize.StageNPq) > 0 Then
+                        Exit For
+
+                    End If
+
+                End If
+
+
+            Next
+
+
+        End Sub
+
+    End Class
+
+End Module

@@ -1,0 +1,213 @@
+Imports System.Math
+
+Partial Friend Module PileAnalysisModule4
+
+    Partial Public Class PileAnalyzer
+
+        Public Sub SetAllStressPointsNH(ByRef pns As CountryLookup.ProjectModel, ByVal pile_step_number As Integer, ByVal converganceMethod As BoringHelpers.Boring, ByVal converganceSubStep As Integer, ByRef pStressAnalysis As List(Of EarthPressure.SoilLayer2), ByRef pileLayers As SoilCodeDefaults.SoilCodeSet, ByRef project As SummaryTableBuilder.DesignSection, ByRef IsBerezanstev As Boolean, ByRef IsVesic As Boolean, ByRef IsMeyerhof As Boolean, ByRef Unit As String, ByRef stressPt As PileResultCopier.StressPoint, ByVal QsF As Double, ByVal Qcpf As Double, ByRef ExcavateStr As FormulaFormatting.FractionBuilder, ByRef pile As CodeTables.PileModel, ByRef Qs_codes As PileAnalysisModule3.PileAnalysisSettings, ByRef pileAllow As PileResultCopier.PileAnalysis, ByVal IncloudQp As Boolean, Optional ByRef gamma_m As Double = 1.0, Optional ByVal ConsiderEQ_Shear As Boolean = False)
+            Dim detailedOutput As Integer = BinaryResources.GetInt(1)
+            If project.ModelType = BinaryResources.GetInt(0) Then
+                SetStressPointBasicProperties(pile_step_number, converganceMethod, converganceSubStep, project.ProjectInfo.UnitSystem, pStressAnalysis, pileLayers, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, BinaryResources.GetInt(1) <> 0, pile, pileAllow, IncloudQp, pile.AnglePlan, pns)
+            Else
+                SetStressPointBasicProperties(pile_step_number, converganceMethod, converganceSubStep, project.ProjectInfo.UnitSystem, pStressAnalysis, pileLayers, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, BinaryResources.GetInt(1) <> 0, pile, pileAllow, IncloudQp, pile.AnglePlan, pns)
+            End If
+            If pile.PileInstallMethod = BinaryResources.GetInt(2) Or pile.PileInstallMethod = BinaryResources.GetInt(0) Or pile.PileInstallMethod = BinaryResources.GetInt(16) Then
+                DrilledPile_AdjustSideForBonds(pile_step_number, converganceMethod, converganceSubStep, project.ProjectInfo.UnitSystem, pStressAnalysis, pileLayers, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, Qs_codes, pile)
+            End If
+            Dim Consider_FSshaft As Boolean = BinaryResources.GetInt(1) <> 0
+
+            If pile.GeneralType = 0 Then
+                If PileCanBePlugged(pile) Then
+                    If pile.PileTipPlugCondition > BinaryResources.GetInt(1) Then
+                        Consider_FSshaft = BinaryResources.GetInt(0) <> 0
+                    End If
+                End If
+            End If
+
+            CalculateStressPointDesignShearNH(pns, pile_step_number, converganceMethod, converganceSubStep, pStressAnalysis, pileLayers, project, IsBerezanstev, IsVesic, IsMeyerhof, Unit, stressPt, ExcavateStr, pile, Qs_codes, pileAllow, IncloudQp, Consider_FSshaft, BinaryResources.GetInt(1) <> 0)
+
+
+            If pile.GeneralType = 0 Then
+                If PileCanBePlugged(pile) And pile.PileTipPlugCondition = BinaryResources.GetInt(3) Then
+                    If pile.PileInstallMethod = BinaryResources.GetInt(3) Then
+                        AdjustTipResistanceForDrivenOpenPilesAuto(pns, pile_step_number, converganceMethod, converganceSubStep, pStressAnalysis, pileLayers, project, BinaryResources.GetInt(1) <> 0, IsVesic, IsMeyerhof, Unit, stressPt, ExcavateStr, pile, Qs_codes, pileAllow, BinaryResources.GetInt(0) <> 0)
+                    End If
+                End If
+            End If
+
+            Dim ShaftGEO As Double = Return_ShaftGEoNH(project, stressPt, pile)
+            pileAllow.ShaftUltimate(pile_step_number) = ShaftGEO
+            '1)___________ultimate____________________
+            If pile.GeneralType = BinaryResources.GetInt(3) Then
+                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 61540))
+                pileAllow.ShaftUltimate(pile_step_number) = BinaryResources.GetDouble(8)
+            End If
+
+            Dim StressPointPileLayerID As Integer = BinaryResources.GetInt(1)
+            Dim qpStressFraction As Double = BinaryResources.GetDouble(8)
+            If pile.IsHelical() Then
+                qpStressFraction = PileAnalysisModule4.StressPointDistanceToHelicalPlate(BinaryResources.GetInt(1), pile.HelixPlates(StressPointPileLayerID), stressPt)
+            End If
+
+            pileAllow.TipUltimate(pile_step_number) = BinaryResources.GetDouble(8)
+            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57917), CStr(Math.Round(pileAllow.ShaftUltimate(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 57767))
+
+            If pile.GeneralType = BinaryResources.GetInt(3) Then
+                pileAllow.TipUltimate(pile_step_number) = BinaryResources.GetDouble(8)
+            End If
+
+            If detailedOutput <> 0 Then
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 59562), TextDecoder.Decode("", 57410), CStr(Math.Round(qpStressFraction, BinaryResources.GetInt(2))) & CountryLookup.GeneralInfo().LengthUnit, TextDecoder.Decode("", 59641))
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), CStr(Math.Round(pileAllow.TipUltimate(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 61499))
+            End If
+
+            pileAllow.SideUltimate(pile_step_number) = BinaryResources.GetDouble(8)
+            If detailedOutput <> 0 Then
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), CStr(Math.Round(pileAllow.SideUltimate(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit & TextDecoder.Decode("", 58106))
+            End If
+
+            '2)___________WithFS___________________________
+            pileAllow.SideAllowable(pile_step_number) = BinaryResources.GetDouble(8)
+            If detailedOutput <> 0 Then
+                ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58195), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60286), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.SideAllowable(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.SideUltimate(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
+            End If
+
+            pileAllow.SideAllowableFinal(pile_step_number) = pileAllow.SideAllowable(pile_step_number)
+
+            ' _______Allowable_Pile_Head_Loads______________
+            pileAllow.ShaftAllowable(pile_step_number) = pileAllow.ShaftUltimate(pile_step_number) / QsF
+            ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.ShaftAllowable(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.ShaftUltimate(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
+
+            pileAllow.TipAllowable(pile_step_number) = pileAllow.TipUltimate(pile_step_number) / QsF
+            If detailedOutput <> 0 Then
+                ExcavateStr.Add_TwoParameterFractionExtended(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57870), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59703), "", TextDecoder.Decode("", 57456), TextDecoder.Decode("", 63060), "", CStr(Math.Round(pileAllow.TipAllowable(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit, Math.Round(pileAllow.TipUltimate(pile_step_number), pns.GeneralInfo.FractionDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(QsF, BinaryResources.GetInt(2)))
+            End If
+
+            pileAllow.ShaftAllowableUplift(pile_step_number) = pileAllow.ShaftAllowable(pile_step_number)
+            pileAllow.TipAllowableDesign(pile_step_number) = pileAllow.TipAllowable(pile_step_number)
+
+            '4)Allowable Bearing Forces on stressPoint along the shaft
+            pileAllow.CombinedAllowable(pile_step_number) = pileAllow.SideAllowable(pile_step_number) + pileAllow.TipAllowable(pile_step_number) + pileAllow.AddedResistance.Allowable(pile_step_number)
+            pileAllow.CombinedUltimate(pile_step_number) = pileAllow.SideUltimate(pile_step_number) + pileAllow.TipUltimate(pile_step_number) + pileAllow.AddedResistance.Ultimate(pile_step_number)
+            pileAllow.CombinedAllowable2(pile_step_number) = pileAllow.SideAllowable(pile_step_number) + pileAllow.TipAllowableDesign(pile_step_number)
+            pileAllow.CombinedUltimate2(pile_step_number) = pileAllow.SideUltimate(pile_step_number) + pileAllow.TipUltimate(pile_step_number)
+
+            '5)Uplift
+            Dim Pall, Pult, PultShaft, PultPoint As Double
+            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60251))
+            pileAllow.UpliftAllowable(pile_step_number) = Pall + pileAllow.ShaftAllowable(pile_step_number) + pileAllow.AddedResistance.Allowable(pile_step_number)
+            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58202))
+            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61366), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 62174), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 60516), CStr(Math.Round(pileAllow.UpliftAllowable(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.ShaftAllowable(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.AddedResistance.Allowable(pile_step_number), pns.GeneralInfo.FractionDigits))
+            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 62230))
+
+            pileAllow.UpliftUltimate(pile_step_number) = Pult + pileAllow.ShaftUltimate(pile_step_number) + pileAllow.AddedResistance.Ultimate(pile_step_number)
+            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60604))
+
+            ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57930), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 58503), TextDecoder.Decode("", 57825), TextDecoder.Decode("", 62949), CStr(Math.Round(pileAllow.UpliftUltimate(pile_step_number), pns.GeneralInfo.FractionDigits)), CountryLookup.GeneralInfo().ForceUnit, Math.Round(pileAllow.ShaftUltimate(pile_step_number), pns.GeneralInfo.FractionDigits), Math.Round(pileAllow.AddedResistance.Ultimate(pile_step_number), pns.GeneralInfo.FractionDigits))
+            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58572))
+
+            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59274))
+            pileAllow.UpliftShaftAllowable(pile_step_number) = PultShaft + pileAllow.ShaftAllowableUplift(pile_step_number)
+            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 59588), CStr(Math.Round(pileAllow.UpliftShaftAllowable(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59160))
+            pileAllow.UpliftShaftUltimate(pile_step_number) = PultPoint + pileAllow.ShaftUltimate(pile_step_number)
+
+            ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60524), CStr(Math.Round(pileAllow.UpliftShaftUltimate(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+
+            ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 63334))
+            pileAllow.CombinedAllowable(pile_step_number) = pileAllow.UpliftAllowable(pile_step_number) + BinaryResources.GetDouble(240)
+            pileAllow.CombinedUltimate(pile_step_number) = pileAllow.UpliftUltimate(pile_step_number) + BinaryResources.GetDouble(240)
+            pileAllow.CombinedAllowable2(pile_step_number) = pileAllow.UpliftShaftAllowable(pile_step_number) + BinaryResources.GetDouble(240)
+            pileAllow.CombinedUltimate2(pile_step_number) = pileAllow.UpliftShaftUltimate(pile_step_number) + BinaryResources.GetDouble(240)
+            pileAllow.TipAllowable(pile_step_number) = pileAllow.TipAllowable(pile_step_number)
+            pileAllow.TipUltimate(pile_step_number) = pileAllow.TipUltimate(pile_step_number)
+
+            Dim FS_qsf As Double = BinaryResources.GetDouble(9)
+            Dim FSqpf As Double = BinaryResources.GetDouble(9)
+            Dim FS_qsf2, FSqpf2, FS_qsf3, FSqpf3 As Double
+
+            If pileLayers.IsActive6 Then
+                Dim AASHTOpileType As Integer = pile.ReturnAASHTOpileType()
+                Dim FrictionMethod As Integer = Qs_codes.Shaft_Friction_Method
+                ReturnEquivalentPhi_AASHTOtype(FS_qsf, FSqpf, stressPt, pileLayers.Reinforcements(AASHTOpileType), AASHTOpileType, FrictionMethod)
+                ReturnEquivalentPhi_AASHTOtype(FS_qsf2, FSqpf2, stressPt, pileLayers.Reinforcements(AASHTOpileType), AASHTOpileType, FrictionMethod, qpStressFraction)
+                ReturnEquivalentPhi_AASHTOtype(FS_qsf3, FSqpf3, stressPt, pileLayers.Reinforcements(AASHTOpileType), AASHTOpileType, FrictionMethod, qpStressFraction)
+
+                pileAllow.ShaftAllowable(pile_step_number) = pileAllow.ShaftUltimate(pile_step_number) * FS_qsf
+                pileAllow.ShaftAllowableUplift(pile_step_number) = pileAllow.ShaftUltimate(pile_step_number) * FSqpf
+
+                pileAllow.UpliftAllowable(pile_step_number) = Pall + pileAllow.ShaftAllowable(pile_step_number) + pileAllow.AddedResistance.Allowable(pile_step_number)
+                pileAllow.UpliftShaftAllowable(pile_step_number) = Pall + pileAllow.ShaftAllowableUplift(pile_step_number)
+
+
+                pileAllow.CombinedAllowable2(pile_step_number) = pileAllow.UpliftShaftAllowable(pile_step_number) + BinaryResources.GetDouble(240)
+
+
+                pileAllow.CombinedUltimate2(pile_step_number) = pileAllow.UpliftShaftUltimate(pile_step_number) + BinaryResources.GetDouble(240)
+                pileAllow.CombinedAllowable(pile_step_number) = pileAllow.UpliftAllowable(pile_step_number) + BinaryResources.GetDouble(240)
+
+            End If
+
+            '6)
+            pileAllow.PallGEO(pile_step_number) = Math.Min(pileAllow.UpliftAllowable(pile_step_number), pileAllow.CombinedAllowable(pile_step_number))
+            pileAllow.PallUpliftGEO(pile_step_number) = Math.Min(pileAllow.UpliftShaftAllowable(pile_step_number), pileAllow.CombinedAllowable2(pile_step_number))
+            pileAllow.PultGEO(pile_step_number) = Math.Min(pileAllow.UpliftUltimate(pile_step_number), pileAllow.CombinedUltimate(pile_step_number))
+            pileAllow.PultUpliftGEO(pile_step_number) = Math.Min(pileAllow.UpliftShaftUltimate(pile_step_number), pileAllow.CombinedUltimate2(pile_step_number))
+
+            If detailedOutput <> 0 Then
+                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59515))
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60503), CStr(Math.Round(pileAllow.PallGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 57389))
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60358), CStr(Math.Round(pileAllow.PultGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 58899))
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.PallUpliftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 60472))
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.PultUpliftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+            Else
+                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59515))
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60503), CStr(Math.Round(pileAllow.PallGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 61689))
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60358), CStr(Math.Round(pileAllow.PultGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 63435))
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60234), CStr(Math.Round(pileAllow.PallUpliftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 62179))
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(pileAllow.PultUpliftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+            End If
+
+            If pileAllow.PallGEO(pile_step_number) > BinaryResources.GetDouble(8) Then
+                pileAllow.FS_GEO(pile_step_number) = pileAllow.PultGEO(pile_step_number) / pileAllow.PallGEO(pile_step_number)
+            Else
+                pileAllow.FS_GEO(pile_step_number) = Qcpf
+            End If
+            ''Pile Weight
+            pile.BasePileWeight = PileWeight_NH(pile_step_number, BinaryResources.GetInt(1), project.ProjectInfo, pile, pileAllow, pns)
+            If Qs_codes.IncludePileWeight > BinaryResources.GetInt(1) Then
+                ExcavateStr.Add_SimpleText(TextDecoder.Decode("", 59371))
+                Dim Lp_favor As Double = QsF
+
+                If project.Stages(pile_step_number).SoilCode_Use Or project.Stages(pile_step_number).UseMultipleCodes Then
+                    Dim LP As Double = pileLayers.Cases(BinaryResources.GetInt(1)).F_LP
+                    Lp_favor = pileLayers.Cases(BinaryResources.GetInt(1)).F_LPfavor
+
+                    If pileLayers.IsActive6 Then
+                        Dim d_LP As Double = pileLayers.Cases(BinaryResources.GetInt(1)).FS_DeadLoad.ValMax
+                        Lp_favor = pileLayers.Cases(BinaryResources.GetInt(1)).FS_DeadLoad.ValMin
+                    End If
+                End If
+
+
+                ExcavateStr.Add_SimpleEqual(TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pile.BasePileWeight, project.ProjectInfo.FractionDigits)), project.ProjectInfo.ForceUnit)
+                pileAllow.PultUpliftGEO(pile_step_number) += pile.BasePileWeight
+                ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 60581), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), TextDecoder.Decode("", 61407), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.PultUpliftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+                pileAllow.PallUpliftGEO(pile_step_number) += pile.BasePileWeight / Lp_favor
+
+                ExcavateStr.Add_TwoParameterAdd(TextDecoder.Decode("", 57360), TextDecoder.Decode("", 57844), TextDecoder.Decode("", 57360), TextDecoder.Decode("", 61018), CStr(Math.Round(BinaryResources.GetDouble(9) / Lp_favor, BinaryResources.GetInt(2))) & TextDecoder.Decode("", 61639), TextDecoder.Decode("", 62046), CStr(Math.Round(pileAllow.PallUpliftGEO(pile_step_number), pns.GeneralInfo.FractionDigits)), pns.GeneralInfo.ForceUnit)
+
+
+            End If
+
+        End Sub
+
+    End Class
+
+End Module

@@ -1,0 +1,224 @@
+Partial Module PileAnalysisModule4
+    Partial Public Class PileAnalyzer
+        Public Sub SetStressPointDesignShearNH(ByRef Index As Integer, ByRef InitBoreholes As PileResultCopier.StressPoint, ByRef SaveStressProfileV2 As Boolean, ByRef Project As SummaryTableBuilder.DesignSection, ByRef OE As PileAnalysisModule3.PileAnalysisSettings, ByRef StepKeeper As String, ByRef Anchor As CodeTables.HelicalAnchor, ByRef ResultsDS As FormulaFormatting.FractionBuilder, ByRef Dpile As CodeTables.PileModel)
+            Dim DFRMultiplier, FrictionFactor, InitialZets As Double
+            Dim CovA, CovB, TanDFr, TanDFrTanWFr, OneDimStressPtDistancefromStart, SurfaceY As Double
+            Dim IsSteel As Boolean
+            If Project.ProjectInfo.UnitSystem = 1 Then
+                InitialZets = BinaryResources.GetDouble(235)
+            Else
+                InitialZets = Project.ProjectInfo.Offset
+                If Project.ProjectInfo.UnitSystem = BinaryResources.GetInt(16) Then
+                    InitialZets = Project.ProjectInfo.Offset * BinaryResources.GetDouble(236)
+                End If
+            End If
+            FrictionFactor = OE.Return_Friction_Factor
+            FrictionFactor = Math.Min(FrictionFactor, BinaryResources.GetDouble(9))
+            If FrictionFactor <> BinaryResources.GetDouble(9) Then
+                StepKeeper = StepKeeper & TextDecoder.Decode("", 58976) & Math.Round(FrictionFactor, 2) & TextDecoder.Decode("", 62967)
+            End If
+            Dim loa As Integer = InitBoreholes.ZCoord.GetUpperBound(0)
+            Dim AlphaArr(loa) As Double
+            Dim VerticalWallFr = Dpile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+            Dim CohFA = BinaryResources.GetDouble(9)
+            Dim FrFA = BinaryResources.GetDouble(9)
+            Dim CohMult = BinaryResources.GetDouble(9)
+            ResultsDS.Add_SimpleText(TextDecoder.Decode("", 60036) & CStr(Index))
+            If OE.Use_AdditionalMultipliersOnShaft Then
+                CohMult = OE.MULT_Shaft_Cohesion
+                FrFA = OE.MULT_Shaft_Friction
+                ResultsDS.Add_SimpleText(TextDecoder.Decode("", 62182))
+                ResultsDS.Add_SimpleEqual(TextDecoder.Decode("", 61014), TextDecoder.Decode("", 58694), Math.Round(CohMult, 2), TextDecoder.Decode("", 59529))
+                ResultsDS.Add_SimpleEqual(TextDecoder.Decode("", 61014), TextDecoder.Decode("", 60005) & GeometryHelpers.ConfigTextTwo, Math.Round(CohMult, 2), TextDecoder.Decode("", 58439))
+                IsSteel = True
+            End If
+            If OE.UseShaftDisturbanceFactor Then
+                CohFA = Math.Max(OE.ReferenceLoad, BinaryResources.GetDouble(8))
+                ResultsDS.Add_SimpleText(TextDecoder.Decode("", 62848))
+                ResultsDS.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 60639), Math.Round(CohFA, 2), TextDecoder.Decode("", 58968))
+            End If
+            Select Case OE.Shaft_Friction_Method
+                Case 0
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 61838))
+                    ResultsDS.Add_TwoParameterSubtract(TextDecoder.Decode("", 60961), TextDecoder.Decode("", 58085), TextDecoder.Decode("", 61558), "", TextDecoder.Decode("", 60618) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 62967), "", TextDecoder.Decode("", 57345), "")
+                Case 1
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 60332))
+                    ResultsDS.Add_TwoParameterLastParenthesesPower(TextDecoder.Decode("", 60961), TextDecoder.Decode("", 58085), TextDecoder.Decode("", 59295), "", TextDecoder.Decode("", 63673), "", TextDecoder.Decode("", 63228) & GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 63120), TextDecoder.Decode("", 62109))
+                Case BinaryResources.GetInt(20)
+                    ResultsDS.Add_TwoParameterLastParenthesesPower(TextDecoder.Decode("", 60961), TextDecoder.Decode("", 58085), TextDecoder.Decode("", 60839) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 62760), "", TextDecoder.Decode("", 63673), "", TextDecoder.Decode("", 57897) & GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 63120), TextDecoder.Decode("", 62109))
+            End Select
+            ResultsDS.Add_SimpleText(TextDecoder.Decode("", 62158))
+            Select Case OE.Adhesion.Adhesion_Mode
+                Case 0
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 62918))
+                    ResultsDS.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 60334), Math.Round(OE.Adhesion.AdhesionAtLimit1, 2), TextDecoder.Decode("", 57379) & Math.Round(OE.Adhesion.Clim1, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Grade)
+                    ResultsDS.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59406), Math.Round(OE.Adhesion.AdhesionAtLimit2, 2), TextDecoder.Decode("", 63708) & Math.Round(OE.Adhesion.Clim2, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Grade)
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 58324))
+                Case 1
+                    ResultsDS.Add_SimpleEqual(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59941), Math.Round(OE.Adhesion.Cmult, 2), TextDecoder.Decode("", 57863))
+                Case 2
+                    Dim CmultM As Double = BinaryResources.GetDouble(974)
+                    If CountryLookup.GeneralInfo().UnitSystem = 3 Then CmultM = BinaryResources.GetDouble(2733)
+                    If CountryLookup.GeneralInfo().UnitSystem > 3 Then CmultM = Math.Round(BinaryResources.GetDouble(2733) * UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).S, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 1)
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 62834))
+                    ResultsDS.Add_TwoParameterFraction(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59609), CStr(CmultM) & CountryLookup.GeneralInfo().Grade, "", TextDecoder.Decode("", 61429), TextDecoder.Decode("", 62358), TextDecoder.Decode("", 61793), TextDecoder.Decode("", 62109))
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 60785))
+                Case 3
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 60213))
+                Case 4
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 61234))
+                Case 12
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 63317))
+                Case 5
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 58603))
+                Case 8
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 62838))
+                Case 10
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 61523))
+                Case 6
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 61870))
+                Case 7
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 59951))
+                Case 9
+                    ResultsDS.Add_FractionTwoByOne(TextDecoder.Decode("", 61071) & GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 62109), TextDecoder.Decode("", 61490), TextDecoder.Decode("", 61558), "", TextDecoder.Decode("", 57697), TextDecoder.Decode("", 62358), TextDecoder.Decode("", 60725), GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 59288), TextDecoder.Decode("", 60725), TextDecoder.Decode("", 59985), TextDecoder.Decode("", 62109))
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 61208))
+                Case 11
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 60542))
+                Case 13
+                    ResultsDS.Add_SimpleText(TextDecoder.Decode("", 59871))
+            End Select
+            ResultsDS.Add_SimpleEqual(GeometryHelpers.CaptionText, "", Math.Round(VerticalWallFr * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10), 3), TextDecoder.Decode("", 62999))
+            ResultsDS.Add_TwoParameterMultiply(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 61604), TextDecoder.Decode("", 62234), TextDecoder.Decode("", 58085), GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 59379), TextDecoder.Decode("", 57668), TextDecoder.Decode("", 62109))
+            ResultsDS.Add_SimpleEqual(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 59379), TextDecoder.Decode("", 60064), TextDecoder.Decode("", 60707))
+            ResultsDS.Add_ThreeParameterAdd(GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 57505), TextDecoder.Decode("", 60429) & GeometryHelpers.CaptionText & TextDecoder.Decode("", 62366) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 59379), "", TextDecoder.Decode("", 63251), TextDecoder.Decode("", 57568) & GeometryHelpers.CaptionText & TextDecoder.Decode("", 62366) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 61604), "", TextDecoder.Decode("", 63251), TextDecoder.Decode("", 62274) & GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 61604), "", TextDecoder.Decode("", 57936), TextDecoder.Decode("", 62109))
+            ResultsDS.Add_SimpleText(TextDecoder.Decode("", 61936))
+            If IsSteel Then
+                ResultsDS.Add_ThreeParameterMultiply(GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 60922) & GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 61014), TextDecoder.Decode("", 60005) & GeometryHelpers.ConfigTextTwo, GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 57505), TextDecoder.Decode("", 62617) & GeometryHelpers.ConfigTextTen & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 62993) & TextDecoder.Decode("", 62967), "", TextDecoder.Decode("", 60041), TextDecoder.Decode("", 62109))
+                ResultsDS.Add_ThreeParameterMultiply(GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 60368), TextDecoder.Decode("", 61014), TextDecoder.Decode("", 58694), GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 62855), TextDecoder.Decode("", 62250), "", TextDecoder.Decode("", 60272), TextDecoder.Decode("", 62109))
+            Else
+                ResultsDS.Add_TwoParameterMultiply(GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 60922) & GeometryHelpers.ConfigTextTwo, GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 57505), TextDecoder.Decode("", 62617) & GeometryHelpers.ConfigTextTen & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 62993) & TextDecoder.Decode("", 62967), "", TextDecoder.Decode("", 60041), TextDecoder.Decode("", 62109))
+                ResultsDS.Add_TwoParameterMultiply(GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 60368), GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 62855), TextDecoder.Decode("", 62250), "", TextDecoder.Decode("", 60272), TextDecoder.Decode("", 62109))
+            End If
+            ResultsDS.Add_TwoParameterAdd(GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 63565), GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 60922) & GeometryHelpers.ConfigTextTwo, GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 60368), TextDecoder.Decode("", 61457), TextDecoder.Decode("", 62109))
+            If Dpile.IsHelical Then
+                ResultsDS.Add_SimpleText(TextDecoder.Decode("", 60158))
+                ResultsDS.Add_TwoParameterMultiply(GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 57793) & GeometryHelpers.ConfigTextTwo, GeometryHelpers.ConfigTextFour, TextDecoder.Decode("", 57505), TextDecoder.Decode("", 62617) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 62967), "", TextDecoder.Decode("", 60041), TextDecoder.Decode("", 62109))
+                ResultsDS.Add_TwoParameterMultiply(GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 62966), GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 62855), TextDecoder.Decode("", 62250), "", TextDecoder.Decode("", 60272), TextDecoder.Decode("", 62109))
+                ResultsDS.Add_TwoParameterAdd(GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 63565), GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 57793) & GeometryHelpers.ConfigTextTwo, GeometryHelpers.ConfigTextSeventeen, TextDecoder.Decode("", 62966), TextDecoder.Decode("", 59898), TextDecoder.Decode("", 62109))
+            End If
+            For i1 = 0 To loa
+                SurfaceY = SurfaceCalculations.Y_SurfaceGeneral(Index, InitBoreholes.XCoord(i1), Project)
+                If InitBoreholes.ZCoord(i1) <= SurfaceY Then
+                    OneDimStressPtDistancefromStart = PileAnalysisModule4.StressPointDistanceFromStart(i1, InitBoreholes)
+                    Exit For
+                End If
+            Next
+            OneDimStressPtDistancefromStart = Dpile.GetLength - OneDimStressPtDistancefromStart
+            For i = 0 To loa
+                AlphaArr(i) = (Math.Abs(InitBoreholes.SVeff(i) * Math.Cos(VerticalWallFr)) + Math.Abs(InitBoreholes.a(i) * Math.Sin(VerticalWallFr))) / BinaryResources.GetDouble(11) + Math.Abs(InitBoreholes.a(i)) / BinaryResources.GetDouble(11)
+                CovA = BinaryResources.GetDouble(9)
+                CovB = BinaryResources.GetDouble(9)
+                Dim NewI As Integer
+                Dim Layer1 As Integer
+                Dim StressIDist, LayerIDist As Double
+                Dim CoreMod As Boolean
+                StressIDist = PileAnalysisModule4.StressPointDistanceFromStart(i, InitBoreholes)
+                For Nl = 1 To Dpile.Sections.Count
+                    If Dpile.Sections.Item(Nl - 1).isWithIn(StressIDist) Then
+                        NewI = Nl - 1
+                        Exit For
+                    End If
+                Next
+                LayerIDist = OneDimStressPtDistancefromStart / (InitBoreholes.i(i) * Project.ProjectInfo.Span)
+                If CallByName(CountryLookup.NonHelicalSections(Dpile.Sections.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 0 Then
+                    Layer1 = 3
+                ElseIf CallByName(CountryLookup.NonHelicalSections(Dpile.Sections.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 1 Then
+                    Layer1 = 0
+                ElseIf CallByName(CountryLookup.NonHelicalSections(Dpile.Sections.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 3 Then
+                    Layer1 = BinaryResources.GetInt(20)
+                End If
+                Dim ExpOut As Boolean = False
+                If InitBoreholes.c(i) > BinaryResources.GetDouble(8) Or InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(15) Then
+                    CovA = Calculations.Tieback.TB_AdhesionTB(OE.Adhesion, InitBoreholes.c(i), Layer1, LayerIDist, InitBoreholes.SoilLayers(i), StressIDist, InitBoreholes.SVeff(i), Dpile.PileInstallMethod, ExpOut)
+                    If ExpOut Then
+                        InitBoreholes.c(i) = InitBoreholes.SoilLayers(i).RockQu
+                        InitBoreholes.FrictionResistance(i) = BinaryResources.GetDouble(8)
+                    End If
+                End If
+                If (Dpile.PileInstallMethod = 2 Or Dpile.PileInstallMethod = 1 Or Dpile.PileInstallMethod = BinaryResources.GetInt(16)) AndAlso InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(16) Then
+                    Select Case OE.DrilledPile_MethodSideRock
+                        Case 1, 2
+                            CoreMod = True
+                        Case 5
+                            If InitBoreholes.SoilLayers(i).RockExactType = 1 AndAlso (InitBoreholes.SoilLayers(i).RockQt > BinaryResources.GetDouble(8) And InitBoreholes.SoilLayers(i).RockQu > BinaryResources.GetDouble(8) And InitBoreholes.SoilLayers(i).REC > BinaryResources.GetDouble(8)) Then
+                                CoreMod = True
+                            End If
+                    End Select
+                End If
+                If CallByName(CountryLookup.NonHelicalSections(Dpile.Sections.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 0 Then
+                    DFRMultiplier = OE.DfrPrimary / BinaryResources.GetDouble(88)
+                    If OE.Adhesion.Adhesion_Mode = BinaryResources.GetInt(15) Or OE.Adhesion.Adhesion_Mode = BinaryResources.GetInt(23) Then
+                        CovA = CovA * OE.DrilledPile_SteelADH
+                    End If
+                    If CoreMod Then
+                        CovB = BinaryResources.GetDouble(8)
+                        CovA = BinaryResources.GetDouble(8)
+                    End If
+                ElseIf CallByName(CountryLookup.NonHelicalSections(Dpile.Sections.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 1 Then
+                    DFRMultiplier = OE.DfrCurrent / BinaryResources.GetDouble(88)
+                    If CoreMod Then
+                        CovB = BinaryResources.GetDouble(8)
+                        CovA = BinaryResources.GetDouble(9)
+                    End If
+                    If OE.UseSoilBonds Then
+                        CovB = BinaryResources.GetDouble(8)
+                        CovA = BinaryResources.GetDouble(9)
+                        InitBoreholes.c(i) = Math.Max(InitBoreholes.SoilLayers(i).Bond * InitialZets, BinaryResources.GetDouble(8))
+                    End If
+                ElseIf CallByName(CountryLookup.NonHelicalSections(Dpile.Sections.Item(NewI).NonHelicalIndex), TextDecoder.Decode("", 58177), CallType.Get) = 3 Then
+                    DFRMultiplier = OE.DfrCurrent / BinaryResources.GetDouble(88)
+                End If
+                TanDFr = Math.Tan(InitBoreholes.FrictionResistance(i) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                TanDFrTanWFr = Math.Tan(InitBoreholes.FrictionResistance(i) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90) * DFRMultiplier)
+                Select Case OE.Shaft_Friction_Method
+                    Case BinaryResources.GetInt(15)
+                        If InitBoreholes.SoilLayers(i).FR > BinaryResources.GetDouble(8) And Not (InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(16)) And Not (InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(15)) And Not (InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(16)) Then
+                            TanDFr = BinaryResources.GetDouble(9)
+                            TanDFrTanWFr = BinaryResources.GetDouble(9)
+                        End If
+                    Case BinaryResources.GetInt(18)
+                        If Project.SPTindex >= 0 Then
+                            If InitBoreholes.SoilLayers(i).FR > BinaryResources.GetDouble(8) Then
+                                If InitBoreholes.SoilLayers(i).SoilType = 0 Or InitBoreholes.SoilLayers(i).SoilType = 3 Or InitBoreholes.SoilLayers(i).SoilType = 2 Then
+                                    TanDFr = BinaryResources.GetDouble(9)
+                                    TanDFrTanWFr = BinaryResources.GetDouble(9)
+                                End If
+                            End If
+                        End If
+                End Select
+                InitBoreholes.k(i) = AlphaArr(i) * TanDFr + InitBoreholes.c(i) * CovA
+                InitBoreholes.d(i) = CovB * FrFA * AlphaArr(i) * TanDFrTanWFr + InitBoreholes.c(i) * CovA * CohFA * CohMult
+                InitBoreholes.h(i) = InitBoreholes.d(i)
+            Next
+            For iii = 0 To loa
+                If PileAnalysisModule4.StressPointDistanceFromPileStart(Dpile, InitBoreholes, iii) < Dpile.Lfree Then
+                    InitBoreholes.q(iii) = BinaryResources.GetDouble(8)
+                    InitBoreholes.d(iii) = BinaryResources.GetDouble(8)
+                    InitBoreholes.h(iii) = BinaryResources.GetDouble(8)
+                    InitBoreholes.k(iii) = BinaryResources.GetDouble(8)
+                    InitBoreholes.q(iii) = BinaryResources.GetDouble(8)
+                End If
+            Next
+            Select Case OE.LimitShaftResistanceMode
+                Case 1
+                    Dim Qs_max As Double = PileCapacityMethods.PileCapacity.FHWA_1999_qsMaxSands(CountryLookup.GeneralInfo())
+                    For i = 0 To InitBoreholes.d.GetUpperBound(0)
+                        If Not InitBoreholes.SoilLayers(i).SoilType = BinaryResources.GetInt(16) Then
+                            InitBoreholes.d(i) = Math.Min(InitBoreholes.d(i), Qs_max)
+                            InitBoreholes.k(i) = Math.Min(InitBoreholes.k(i), Qs_max)
+                        End If
+                    Next
+            End Select
+        End Sub
+    End Class
+End Module

@@ -1,0 +1,333 @@
+Partial Friend Module PileAnalysisModule4
+    Partial Public Class PileAnalyzer
+        Public Shared EnableAdvancedChecks As Boolean = False
+        Public IsCalculated As Boolean
+        Public Deflections As Double()
+        Public Moments As Double()
+        Public AxialForces As Double()
+        Public Deflections2 As Double()
+        Public IsGrouted As Boolean
+        Public AllowableLoads As Boolean = False
+        Public SupportElements As HelixPile.supportElement_FEMresults()
+        Public SafetyFactor As Double
+        Public IsConverged As Boolean = False
+        Public StageCount As Integer = 54
+        Public LayerCount As Integer = 71
+        Public Tolerance As Double
+        Public Const ModeNone As Integer = 0
+        Public Const ModeLinear As Integer = 1
+        Public Const ModeNonlinear As Integer = 2
+
+        Public Sub Analyze(ByRef settings As CountryLookup.ProjectModel, ByRef soilProf As List(Of EarthPressure.SoilLayer2), ByRef soilParams As SummaryTableBuilder.DesignSection, ByRef PYelements As Integer, ByRef api_layers As CodeTables.PileModel,
+                    ByRef pileInfo As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef CalculationResults As PileResultCopier.PileAnalysis, ByRef pyMultipliers As BoringHelpers.Boring,
+                    ByRef LoadGroup As Loads.LoadGroup, ByRef fmCurrentPile As SummaryTableBuilder.LoadCalculator,
+                    ByVal lateralOnly As Boolean, Optional ByVal py_compression As List(Of Double) = Nothing, Optional ByVal py_tension As List(Of Double) = Nothing,
+                    Optional ByVal N_envelope As List(Of Double) = Nothing, Optional ByVal V_envelope As List(Of Double) = Nothing, Optional ByVal M_envelope As List(Of Double) = Nothing)
+
+            Dim old_soilProf As New List(Of EarthPressure.SoilLayer2)
+            For CASING_SEGMENT = 0 To soilProf.Count - 1
+                old_soilProf.Add(New EarthPressure.SoilLayer2(False))
+                soilProf(CASING_SEGMENT).CopyTo(old_soilProf(CASING_SEGMENT), False, False)
+            Next
+            Dim numberOfStages As Int32 = soilParams.GetNumberOfStages
+            IsCalculated = False
+
+            ExamineNonHelicalMaterialIndexes()
+
+            'ESTABLISH WATER STRESS CASE
+            For i As Integer = 0 To soilParams.Walls.Count - 1
+                If soilParams.Walls(i).Flow.Height = BinaryResources.GetDouble(8) Then
+                    soilParams.Walls(i).Flow.Height = FlowBoundaryHelpers.WaterSetDensity(0, soilParams.ProjectInfo)
+                End If
+            Next
+            'CALCULATE LOADS ON EACH PILE
+            LoadGroup.CalculateAllLoadsAllStages(soilParams, -1)
+            'INITIALIZE LOADINGS: ASSIGN CRITICAL VALUES
+            InitializeResultsetc(api_layers, CalculationResults, soilParams)
+            Dim neglect_z_axial As Boolean = True
+
+            If pileInfo(0).PerformDepthAnalysis = False Then
+                FileUtilities.DefaultLog.WriteMSG("Pile Capacity Calculation------------------------------------------------------------------------------------------------------------------")
+                CalculateSupportCapacities(soilParams, api_layers, old_soilProf, CalculationResults.MyXML, CalculationResults, pyMultipliers, numberOfStages, pileInfo, lateralOnly, V_envelope, M_envelope, settings, neglect_z_axial, True)
+            Else
+                FileUtilities.DefaultLog.WriteMSG("Pile Capacity Calculation Depth Analysis------------------------------------------------------------------------------------------------------------------")
+                CalculateSupportCapacitiesDepthAnalysis(soilParams, api_layers, old_soilProf, CalculationResults.MyXML, CalculationResults, pyMultipliers, numberOfStages, pileInfo, LoadGroup, lateralOnly, settings, fmCurrentPile, neglect_z_axial)
+            End If
+            'CALCULATE SUPPORT STRUCTURAL CAPACITY
+            If api_layers.IsHelical Then
+                FileUtilities.DefaultLog.WriteMSG("Pile Structural Capacity Calculation------------------------------------------------------------------------------------------------------------------")
+                CalculateStructuralCapAllStages(api_layers, soilParams, CountryLookup.HelicalAnchors(), CalculationResults, LoadGroup, pileInfo)
+            End If
+            'CALCULATE RATIOS AND PASS DOWN CASING DATA TO INPUT
+
+            FileUtilities.DefaultLog.WriteMSG("Calculate Ratios and pass loads to input data--------------------------------------------------------------------------------------------")
+            CalculateRatiosAndPassLoads(LoadGroup, CalculationResults.MyXML, soilParams, False, api_layers, CalculationResults, pileInfo, fmCurrentPile)
+
+            FileUtilities.DefaultLog.WriteMSG("Determine critical loads and stages so far-----------------------------------------------------------------------------------------------")
+            CalculationResults.DetermineCriticalLoadsAndStages()
+            'ESTABLISH/UPDATE SUPPORT CAPACITY: Ult, Service
+
+            IsCalculated = True
+            For i = 0 To numberOfStages
+                soilParams.Stages(i).IsCalculated = True
+            Next
+            FileUtilities.DefaultLog.WriteMSG("HELICAL SETTLEMENT ANALYSIS-----------------------------------------------------------------------------------------------------------------")
+            PerformSettlementAnalysis(old_soilProf, api_layers, soilParams, pileInfo, CalculationResults, neglect_z_axial, settings)
+            SettlementAnalysis_PassCriticalValuesToDS(CalculationResults, pileInfo)
+            SetStressRatios_PYresponseList(soilParams, CalculationResults, LoadGroup)
+
+            CalculationResults.HasFEM = True
+
+            If api_layers.IsHelical AndAlso (pileInfo(0).TorqueFactorProfile >= 0 And pileInfo(0).ApplyPileWeightCorrection) Then
+                'EXPECTED INSTALLATION TORQUE
+                FileUtilities.DefaultLog.WriteMSG("Calculating Average Expected Installation Torque and integrating FINAL capacity values-------------------------------------------------")
+                CalculateInstallationTorqueDepthAnalysis(soilParams, old_soilProf, api_layers, pileInfo(0), CalculationResults, lateralOnly, settings, fmCurrentPile)
+            End If
+            CalculateWaveAndFlowPressuresForAllStagesSinglePile(soilParams, api_layers, CalculationResults)
+
+            Dim FEMpileActive As Boolean = True
+            For j = 0 To CalculationResults.IsActive.GetUpperBound(0)
+                Dim layer_temp_user_code As New SoilCodeDefaults.SoilCodeSet
+                SoilCodeDefaults.Reset_SoilCode(layer_temp_user_code)
+                soilParams.Return_TempUserCode(j, soilParams.Return_UserCodeIndex(), layer_temp_user_code)
+                CalculationResults.Redim_LateralStageResults(CalculationResults.LateralResultsX(j), pileInfo(j))
+                CalculationResults.Redim_LateralStageResults(CalculationResults.LateralResultsY(j), pileInfo(j))
+
+                Dim DD_load As SummaryTableBuilder.LoadCalculator
+                Dim waveTrapLoad As SummaryTableBuilder.LoadCalculator
+
+                If CalculationResults.IsActive(j) AndAlso Not pileInfo(j).Multipliers.LateralDisabled Then
+                    Dim firstAltFloodStageRan As Integer = -1
+                    If pileInfo(j).DownDragSettings.ANALYSIS_TYPE > 0 Then
+
+                        DD_load = New SummaryTableBuilder.LoadCalculator
+                        'MATCH DOWNDRAG PROFILE WITH SHAFT RESISTANCE
+                        DownDragModule.DownDragLoadCalculator.PassDownDragFromShaftResistance(CalculationResults.AxialResistance(j))
+                        DD_load = DownDragModule.DownDragLoadCalculator.GenerateDownDragLoads(pileInfo(j).DownDragSettings,
+                                                                                            CalculationResults.AxialResistance(j),
+                                                                                            True,
+                                                                                            firstAltFloodStageRan,
+                                                                                            CalculationResults,
+                                                                                            j,
+                                                                                            Me,
+                                                                                            soilParams,
+                                                                                            api_layers,
+                                                                                            pileInfo(j),
+                                                                                            LoadGroup,
+                                                                                            fmCurrentPile,
+                                                                                            layer_temp_user_code,
+                                                                                            settings)
+
+                    End If
+
+                    If soilParams.Stages(j).DesignSettings.DesignMethod > 0 Or soilParams.Stages(j).FloodSettings.CalculationMode > 0 Then
+                        waveTrapLoad = GenerateWaveTrapLoadForLateralAnalysis(CalculationResults.AxialResistance(j), api_layers, soilParams, j)
+                    End If
+
+                    If LateralAnalysisEnabled Then
+                        FileUtilities.DefaultLog.WriteMSG("Run Lateral Analysis Stage------------------------------------------------------------------------------------------------------------------" & j)
+                        Dim enm_MethodType As Integer = pileInfo(j).Multipliers.AnalysisType
+                        FileUtilities.DefaultLog.WriteMSG("For FEM analysis, running stages with setting: PYdefinitionType = ")
+                        If soilParams.DeepFNDanalysisMode = 1 Then
+                            AdjustPYfactorsForLatAnalysis(py_compression, pileInfo(j), j, api_layers.GetLength)
+                        End If
+
+                        If pileInfo(j).Multipliers.AnalysisType = 1 Then
+                            FileUtilities.DefaultLog.WriteMSG("Code not set up completely yet-- running original pier/pile methodolgies")
+                            PerformLateralAnalysisOneStage(j, 1, False, soilParams, api_layers, pileInfo(j), CalculationResults, LoadGroup, fmCurrentPile, layer_temp_user_code.Cases(0).F_RES, DD_load, firstAltFloodStageRan, False, waveTrapLoad, settings, FEMpileActive, 0)
+
+                            'HERE PERFORM A FULL PILE FEM ANALYSIS
+                            FileUtilities.DefaultLog.WriteMSG("FEM PILE RUN - running as pure pile with optimized P-Y elements")
+                            PerformLateralAnalysisOneStage(j, 0, True, soilParams, api_layers, pileInfo(j), CalculationResults, LoadGroup, fmCurrentPile, layer_temp_user_code.Cases(0).F_RES, DD_load, firstAltFloodStageRan, True, waveTrapLoad, settings, FEMpileActive, 0)
+                        Else
+                            FileUtilities.DefaultLog.WriteMSG("FEM PILE RUN - running as pure pile with optimized P-Y elements")
+                            PerformLateralAnalysisOneStage(j, pileInfo(j).Multipliers.AnalysisType, True, soilParams, api_layers, pileInfo(j), CalculationResults, LoadGroup, fmCurrentPile, layer_temp_user_code.Cases(0).F_RES, DD_load, firstAltFloodStageRan, True, waveTrapLoad, settings, FEMpileActive, 0)
+                        End If
+                        pileInfo(j).Multipliers.AnalysisType = enm_MethodType
+                    End If
+                End If
+            Next
+
+            If api_layers.GeneralType = 3 Then
+                'COMPLETE RIGID PIER CLASSIFICATION CHECKS
+                CalculateStoneColumnStressChecks(api_layers, soilParams, CalculationResults)
+            End If
+
+            If LateralAnalysisEnabled Then
+                Dim lstStages As Integer = numberOfStages
+                For i = 0 To lstStages
+                    CalculationResults.DetermineCriticalStructuralCheck(i)
+                Next
+                CalculateRatiosAndPassLoads(LoadGroup, CalculationResults.MyXML, soilParams, True, api_layers, CalculationResults, pileInfo, fmCurrentPile)
+                SetStressRatios_PYresponseList(soilParams, CalculationResults, LoadGroup)
+            End If
+
+            CalculationResults.DetermineCriticalLoadsAndStages()
+
+        End Sub
+
+        Public Function AnalyzeDeepEX(ByRef DeepEXsettings As CountryLookup.ProjectModel, ByRef soilProf As List(Of EarthPressure.SoilLayer2), ByRef soilParams As SummaryTableBuilder.DesignSection,
+                 ByRef api_layers As CodeTables.PileModel, ByRef pileInfo As PileAnalysisModule3.PileAnalysisSettings, ByRef CalculationResults As PileResultCopier.PileAnalysis,
+                 ByRef pyMultipliers As BoringHelpers.Boring, ByRef LoadGroup As Loads.LoadGroup, ByRef FM As SummaryTableBuilder.LoadCalculator, ByVal LateralOnly As Boolean, ByVal makeHelicalResultsResponsive_UltSettOnly As Boolean,
+                    Optional ByVal py_compression As List(Of Double) = Nothing) As Integer
+
+            If AllowableLoads = False Then
+                Return Analyze_BASE_DeepEX(DeepEXsettings, soilProf, soilParams, api_layers, pileInfo, CalculationResults, pyMultipliers, LoadGroup, FM, LateralOnly, makeHelicalResultsResponsive_UltSettOnly)
+            Else
+                Return Analyze_FEM3D_DEEPEX(DeepEXsettings, soilProf, soilParams, api_layers, pileInfo, CalculationResults, pyMultipliers, LateralOnly, makeHelicalResultsResponsive_UltSettOnly, py_compression)
+            End If
+        End Function
+
+        Public Function Analyze_BASE_DeepEX(ByRef deepex_settings As CountryLookup.ProjectModel, ByRef soilProf As List(Of EarthPressure.SoilLayer2), ByRef soilParams As SummaryTableBuilder.DesignSection,
+             ByRef api_layers As CodeTables.PileModel, ByRef pileInfo As PileAnalysisModule3.PileAnalysisSettings, ByRef CalculationResults As PileResultCopier.PileAnalysis,
+             ByRef pyMultipliers As BoringHelpers.Boring, ByRef LoadGroup As Loads.LoadGroup, ByRef FM As SummaryTableBuilder.LoadCalculator, ByVal LateralOnly As Boolean, ByVal resultsResponsive_UltSettOnly As Boolean,
+                    Optional ByVal py_compression As List(Of Double) = Nothing) As Integer
+
+            Dim FEM_analysisResult As Integer
+            Dim old_soilProf As New List(Of EarthPressure.SoilLayer2)
+            For CASING_SEGMENT = 0 To soilProf.Count - 1
+                old_soilProf.Add(New EarthPressure.SoilLayer2(False))
+                soilProf(CASING_SEGMENT).CopyTo(old_soilProf(CASING_SEGMENT), False, False)
+            Next
+            Dim numberOfStages As Int32 = soilParams.GetNumberOfStages
+
+            'For FEM3D the number of stages available is different
+            If AllowableLoads Then
+                numberOfStages = deepex_settings.MaxNumberOfStages
+            End If
+            IsCalculated = False
+
+            'CALCULATE LOADS ON EACH PILE
+            LoadGroup.CalculateAllLoadsAllStages(soilParams, -1)
+
+            Dim neglect_z_axial As Boolean = True
+            Dim N_envelope As Double()
+            Dim M_envelope As Double()
+
+            Dim pileInfoList As List(Of PileAnalysisModule3.PileAnalysisSettings)
+            pileInfoList = New List(Of PileAnalysisModule3.PileAnalysisSettings)
+            pileInfoList.Add(pileInfo)
+
+            If resultsResponsive_UltSettOnly Or IsGrouted Or AllowableLoads Then CalculateNHsectionMNenvelopes(soilParams, N_envelope, M_envelope, deepex_settings, True)
+
+            If pileInfo.PerformDepthAnalysis = False Then
+                CalculateSupportCapacities(soilParams, api_layers, old_soilProf, CalculationResults.MyXML, CalculationResults, pyMultipliers, numberOfStages, pileInfo, LateralOnly, deepex_settings, neglect_z_axial, True)
+            Else
+                CalculateSupportCapacitiesDepthAnalysis(soilParams, api_layers, old_soilProf, CalculationResults.MyXML, CalculationResults, pyMultipliers, numberOfStages, pileInfoList, LoadGroup, LateralOnly, deepex_settings, FM, neglect_z_axial)
+            End If
+
+            'CALCULATE SUPPORT STRUCTURAL CAPACITY
+            If api_layers.IsHelical Then
+                CalculateStructuralCapAllStages(api_layers, soilParams, deepex_settings.ExtraSettings, CalculationResults, LoadGroup, pileInfoList)
+            End If
+
+            'Get exxisting results...
+            CalculateRatiosAndPassLoads(LoadGroup, CalculationResults.MyXML, soilParams, False, api_layers, CalculationResults, pileInfoList, FM)
+            CalculationResults.DetermineCriticalLoadsAndStages()
+            'ESTABLISH/UPDATE SUPPORT CAPACITY: Ult, Service
+
+            IsCalculated = True
+            If Not IsGrouted Then
+                PerformSettlementAnalysis(old_soilProf, api_layers, soilParams, pileInfoList, CalculationResults, neglect_z_axial, deepex_settings)
+                SettlementAnalysis_PassCriticalValuesToDS(CalculationResults, pileInfoList)
+                SetStressRatios_PYresponseList(soilParams, CalculationResults, LoadGroup)
+            End If
+
+            CalculationResults.HasFEM = True
+
+            If api_layers.IsHelical AndAlso (pileInfo.TorqueFactorProfile >= 0 And pileInfo.ApplyPileWeightCorrection) Then
+                'EXPECTED INSTALLATION TORQUE
+                CalculateInstallationTorqueDepthAnalysis(soilParams, old_soilProf, api_layers, pileInfo, CalculationResults, LateralOnly, deepex_settings, FM)
+            End If
+
+            If IsGrouted Then
+                'PATCH
+                'result as pileFEM results, not entirely accurate and used for FEMPile run for groups. I realize that this approach is a bit wrong, the plan later should be to set these results directly inside pileFEMResults during the lateral analysis...
+                For i = 0 To CalculationResults.IsActive.GetUpperBound(0)
+                    CalculationResults.Redim_LateralStageResults(CalculationResults.LateralResultsX(i), pileInfo)
+
+                    If CalculationResults.IsActive(i) = True Then
+                        FemtoPileresults(i, CalculationResults.AxialResistance(i))
+
+                        CalculateStructuralCapacityWithCodesStressPoints(i, api_layers, soilParams, deepex_settings.ExtraSettings, CalculationResults.AxialResistance(i), pileInfo, CalculationResults, LoadGroup, False, False, deepex_settings)
+                    End If
+                Next
+            Else
+
+                For i = 0 To CalculationResults.IsActive.GetUpperBound(0)
+                    CalculationResults.Redim_LateralStageResults(CalculationResults.LateralResultsX(i), pileInfo)
+
+                    If CalculationResults.IsActive(i) = True Then
+                        Dim layer_temp_user_code As New SoilCodeDefaults.SoilCodeSet
+                        SoilCodeDefaults.Reset_SoilCode(layer_temp_user_code)
+                        soilParams.Return_TempUserCode(i, soilParams.Return_UserCodeIndex(), layer_temp_user_code)
+
+                        Dim DD_load As SummaryTableBuilder.LoadCalculator
+                        Dim waveTrapLoad As SummaryTableBuilder.LoadCalculator
+
+                        If LateralAnalysisEnabled Then
+                            Dim firstAltFloodStageRan As Integer = -1
+                            'OLD FORMAT FROM WHEN WE DID IT IN A BACKWARDS ORDER
+                            Dim pileInfoListREF As Integer = Math.Min(i, pileInfoList.Count - 1)
+
+                            If pileInfoList(pileInfoListREF).DownDragSettings.ANALYSIS_TYPE > 0 Then
+                                DD_load = New SummaryTableBuilder.LoadCalculator
+                                'MATCH DOWNDRAG PROFILE WITH SHAFT RESISTANCE
+                                DownDragModule.DownDragLoadCalculator.PassDownDragFromShaftResistance(CalculationResults.AxialResistance(i))
+                                DD_load = DownDragModule.DownDragLoadCalculator.GenerateDownDragLoads(pileInfoList(pileInfoListREF).DownDragSettings,
+                                                                                                    CalculationResults.AxialResistance(i),
+                                                                                                    True,
+                                                                                                    firstAltFloodStageRan,
+                                                                                                    CalculationResults,
+                                                                                                    i,
+                                                                                                    Me,
+                                                                                                    soilParams,
+                                                                                                    api_layers,
+                                                                                                    pileInfo,
+                                                                                                    LoadGroup,
+                                                                                                    FM,
+                                                                                                    layer_temp_user_code,
+                                                                                                    deepex_settings)
+
+                            End If
+
+                            If soilParams.Stages(i).DesignSettings.DesignMethod > 0 Or soilParams.Stages(i).FloodSettings.CalculationMode > 0 Then
+                                waveTrapLoad = GenerateWaveTrapLoadForLateralAnalysis(CalculationResults.AxialResistance(i), api_layers, soilParams, i)
+                            End If
+
+                            Dim tempMethod As Integer = pileInfo.Multipliers.AnalysisType
+                            AdjustPYfactorsForLatAnalysis(py_compression, pileInfo, i, api_layers.GetLength())
+                            Select Case pileInfo.Multipliers.AnalysisType
+                                Case 1, 15
+                                    PerformLateralAnalysisOneStage(i, pileInfo.Multipliers.AnalysisType, False, soilParams, api_layers, pileInfo, CalculationResults, LoadGroup, FM, layer_temp_user_code.Cases(0).F_RES, DD_load, firstAltFloodStageRan, False, waveTrapLoad, deepex_settings, True, 0)
+                            End Select
+
+                            FEM_analysisResult = PerformLateralAnalysisOneStage(i, 0, True, soilParams, api_layers, pileInfoList(pileInfoListREF), CalculationResults, LoadGroup, FM, layer_temp_user_code.Cases(0).F_RES, DD_load, firstAltFloodStageRan, False, waveTrapLoad, deepex_settings, True, 0)
+                            pileInfo.Multipliers.AnalysisType = tempMethod
+
+                            If FEM_analysisResult = 175 Then
+                                Exit For
+                            End If
+                        End If
+
+                    End If
+                Next
+            End If
+
+            If LateralAnalysisEnabled Then
+                Dim lstStages As Integer = numberOfStages
+                For i = 0 To lstStages
+                    CalculationResults.DetermineCriticalStructuralCheck(i)
+                Next
+                CalculateRatiosAndPassLoads(LoadGroup, CalculationResults.MyXML, soilParams, True, api_layers, CalculationResults, pileInfoList, FM)
+                SetStressRatios_PYresponseList(soilParams, CalculationResults, LoadGroup)
+            End If
+
+            CalculationResults.DetermineCriticalLoadsAndStages()
+            CalculationResults.SetMaxMinValuesFromAllStages()
+            Return FEM_analysisResult
+
+        End Function
+
+    End Class
+End Module

@@ -1,0 +1,747 @@
+Imports DeepEx
+
+Partial Module PileAnalysisModule4
+
+    Partial Public Class PileAnalyzer
+
+        ''' <summary>
+        ''' Gets the Perimeter and the Actual Perimeter 
+        ''' accross the fin configuration that applies to a series of points series points were created to measure net fin perimeter
+        ''' </summary>
+        ''' <param name="PileDiameter"></param>
+        ''' <param name="Lseries"></param>
+        ''' <param name="FinConfigs"></param>
+        ''' <param name="Zalluv"></param>
+        ''' <param name="Pile"></param>
+        ''' <param name="stressIndex"></param>
+        ''' <returns></returns>
+        ''' <remarks></remarks>
+        Public Function GetPerimeterForDfinsNH(ByRef PileDiameter As Double, ByRef Lseries As List(Of Double), ByRef FinConfigs As List(Of PileFinModule.PileFinConfiguration), ByRef Zalluv As ProjectInfoHelper.ProjectInfo2, ByRef Pile As PileResultCopier.StressPoint, ByRef stressIndex As Integer)
+            Dim i As Integer
+            Dim select_L As Double = PileAnalysisModule4.StressPointDistanceFromStart(stressIndex, Pile)
+            i = PileFinModule.PileFinConfiguration.ReturnFinConfigIndexAtLength(Lseries, FinConfigs, select_L, Zalluv)
+
+            Dim pwe As Double = FinConfigs(i).ReturnFinAtDepth(select_L, Zalluv.Scale, Lseries(i), True)
+            Dim PEXT As Double = FinConfigs(i).ReturnPerimeterFullNH(PileDiameter, pwe, Zalluv)
+            Dim Pfins As Double = FinConfigs(i).ReturnPerimeterArroundFinsNH(PileDiameter, pwe, Zalluv)
+
+            Return Math.Min(PEXT, Pfins)
+
+        End Function
+
+        Public Function Return_ShaftGEO(ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As PileResultCopier.StressPoint, ByRef uSHAFT As CodeTables.PileModel) As Double
+
+
+            '-----------------------------------------------------------
+            'INICIALITSE
+            Dim dps As Double = lunit.PipeDiameter * uPROJECT.ProjectInfo.Span 'Dp scaled  
+            Dim Af_top As Double = dps * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
+            Dim Af_bot As Double = dps * BinaryResources.GetDouble(10) 'Af at point
+            If lunit.SectionType <> 0 Then
+                Af_top = lunit.PerimeterUser * uPROJECT.ProjectInfo.Span
+            End If
+            Dim IGNORE_LENGTH As Boolean = True
+            If uSHAFT.ShaftIsGrouted Then
+                If uSHAFT.ShaftGroutLimitLength = True Then
+                    IGNORE_LENGTH = False
+                End If
+            End If
+            If lunit.HasExternalPipe = True Then IGNORE_LENGTH = False
+            If lunit.HasExternalRC = True Then IGNORE_LENGTH = False
+
+            'CHECK FOR FINS AT TOP OF PILE
+            Dim CheckPfin As Integer = -1
+            If lunit.HasFins Then
+                CheckPfin = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, lunit.CoatingModel.ConfigTag)
+                If CheckPfin >= BinaryResources.GetInt(1) Then
+                    IGNORE_LENGTH = False
+                End If
+            End If
+
+
+            Dim i As Integer, surfAreaPerLength As Double, Stotal As Double, Ai As Double
+
+
+            'Prepare pile perimeter levels
+            Dim i0 As Integer = Return_iLfix(Pz, uSHAFT)
+            If IGNORE_LENGTH Then
+                'CALCULATE SURFACE AREAS 
+                If uSHAFT.ShaftIsGrouted Then
+                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+                    Af_bot = dps * BinaryResources.GetDouble(10) 'Af at point
+                ElseIf lunit.SectionType <> 0 Then
+                    Af_bot = Af_top
+                End If
+
+                'do for stress points after fix length
+                For i = i0 + BinaryResources.GetInt(0) To Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                    surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.d(i) + Pz.d(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17)
+                    Stotal += surfAreaPerLength
+                Next
+                Ai = Stotal * Af_bot
+
+            Else
+                'CALCULATE SURFACE AREAS 
+                Dim PtopCurrent As Double = 0.0, finconfig As PileFinModule.PileFinConfiguration = Nothing
+                If CheckPfin >= BinaryResources.GetInt(1) Then finconfig = Project3D.PileFinConfigs(CheckPfin)
+                Dim Qbot As Double = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), lunit, uPROJECT, uSHAFT, finconfig)
+                'do for stress points after fix length
+                For i = i0 + BinaryResources.GetInt(0) To Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                    PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, finconfig)
+                    surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.d(i) + Pz.d(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
+                    Qbot = PtopCurrent
+                    Stotal += surfAreaPerLength
+                Next
+                Ai = Stotal
+            End If
+
+
+            '----------------------------------------
+            Return Ai
+
+        End Function
+
+        ''' <summary>
+        ''' Shaft surface area up to a given distance from the start of the pile
+        ''' </summary>
+        ''' <param name="lunit"></param>
+        ''' <param name="uPROJECT"></param>
+        ''' <param name="Pz"></param>
+        ''' <param name="uSHAFT"></param>
+        ''' <param name="MaxLength"></param>
+        ''' <param name="FinningCalculationsOn"></param>
+        ''' <returns></returns>
+        ''' <remarks></remarks>
+        Public Function Return_ShaftGEO(ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef Pz As PileResultCopier.StressPoint, ByRef uSHAFT As CodeTables.PileModel, ByRef MaxLength As Double, FinningCalculationsOn As Boolean) As Double
+            Dim Stotal As Double = 0
+
+            '-----------------------------------------------------------
+            'INICIALITSE
+            Dim dps As Double = lunit.PipeDiameter * uPROJECT.ProjectInfo.Span 'Dp scaled  
+            Dim Af_top As Double = dps * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
+            Dim Af_bot As Double = dps * BinaryResources.GetDouble(10) 'Af at point
+            If lunit.SectionType <> 0 Then
+                Af_top = lunit.PerimeterUser * uPROJECT.ProjectInfo.Span
+            End If
+            Dim IGNORE_LENGTH As Boolean = True
+            If uSHAFT.ShaftIsGrouted AndAlso uSHAFT.ShaftGroutLimitLength Then IGNORE_LENGTH = False
+            If lunit.HasExternalPipe = True Then IGNORE_LENGTH = False
+            If lunit.HasExternalRC = True Then IGNORE_LENGTH = False
+
+            Dim surfAreaPerLength As Double, i As Integer, Ai As Double
+
+            'Prepare pile perimeter levels
+            Dim i0 As Integer = Return_iLfix(Pz, uSHAFT)
+
+            'CHECK FOR FINS AT TOP OF PILE
+            Dim finconfig As PileFinModule.PileFinConfiguration = Nothing
+            If FinningCalculationsOn AndAlso lunit.HasFins Then
+                Dim CheckPfin As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, lunit.CoatingModel.ConfigTag)
+                If CheckPfin >= BinaryResources.GetInt(1) Then
+                    IGNORE_LENGTH = False
+                    finconfig = Project3D.PileFinConfigs(CheckPfin)
+                End If
+            End If
+
+            If IGNORE_LENGTH Then
+                'CALCULATE SURFACE AREAS 
+                If uSHAFT.ShaftIsGrouted Then
+                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+                    Af_bot = dps * BinaryResources.GetDouble(10) 'Af at point
+                ElseIf lunit.SectionType <> 0 Then
+                    Af_bot = Af_top
+                End If
+
+                'do for stress points after fix length
+                For i = i0 + BinaryResources.GetInt(0) To Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                    If PileAnalysisModule4.StressPointDistanceFromStart(i, Pz) > MaxLength Then Exit For
+                    surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.d(i) + Pz.d(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17)
+                    Stotal += surfAreaPerLength
+                Next
+                Ai = Stotal * Af_bot
+
+            Else
+                'CALCULATE SURFACE AREAS 
+                Dim PtopCurrent As Double, Qbot As Double
+                If finconfig Is Nothing Then
+                    Qbot = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), lunit, uPROJECT, uSHAFT, Nothing)
+                    'do for stress points after fix length
+                    For i = i0 + BinaryResources.GetInt(0) To Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                        If PileAnalysisModule4.StressPointDistanceFromStart(i, Pz) > MaxLength Then Exit For
+                        PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, Nothing)
+                        surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.d(i) + Pz.d(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
+                        Qbot = PtopCurrent
+                        Stotal += surfAreaPerLength
+                    Next
+                Else
+                    Qbot = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), lunit, uPROJECT, uSHAFT, finconfig)
+                    'do for stress points after fix length
+                    For i = i0 + BinaryResources.GetInt(0) To Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                        If PileAnalysisModule4.StressPointDistanceFromStart(i, Pz) > MaxLength Then Exit For
+                        PtopCurrent = Return_ShaftGroutPerimeterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, finconfig)
+                        surfAreaPerLength = StressPointDistanceFromNodes(i - BinaryResources.GetInt(0), i, Pz) * (Pz.d(i) + Pz.d(i - BinaryResources.GetInt(0))) * BinaryResources.GetDouble(17) * (PtopCurrent + Qbot) / BinaryResources.GetDouble(11)
+                        Qbot = PtopCurrent
+                        Stotal += surfAreaPerLength
+                    Next
+                End If
+                Ai = Stotal
+            End If
+
+
+            '----------------------------------------
+            Return Ai
+
+        End Function
+
+
+        ''' <summary>
+        ''' Finds shaft diameter or shaft grout diameter at any given stress point
+        ''' </summary>
+        ''' <param name="Pz"></param>
+        ''' <param name="i"></param>
+        ''' <param name="lunit"></param>
+        ''' <param name="uSHAFT"></param>
+        ''' <param name="uPROJECT"></param>
+        ''' <returns></returns>
+        ''' <remarks>
+        ''' </remarks>
+        Public Function Return_ShaftGroutDiameterAtPoint(ByRef Pz As PileResultCopier.StressPoint, ByRef i As Integer, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As CodeTables.PileModel, ExtRC As Boolean, Optional ByVal FinConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
+
+
+            '-----------------------------------------------------------
+            'INICIALITSE
+            Dim dps As Double = lunit.PipeDiameter * uPROJECT.ProjectInfo.Span 'Dp scaled
+            Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
+
+            If ExtRC = True Then
+                If lunit.HasExternalRC = True Then
+                    If soz <= uSHAFT.Lexternal Then
+                        dps = Math.Max(dps, lunit.ConcreteSection.Height * uPROJECT.ProjectInfo.Span)
+                    End If
+                End If
+            End If
+
+            If lunit.HasExternalPipe = True Then
+                If soz <= uSHAFT.Lexternal Then
+                    dps = Math.Max(dps, lunit.ExternalPipe.Dp * uPROJECT.ProjectInfo.Span)
+                End If
+            End If
+
+            If uSHAFT.ShaftIsGrouted Then
+                If uSHAFT.ShaftGroutLimitLength = True Then
+                    Dim LimitL As Double = uSHAFT.Lfix + uSHAFT.Lfree - uSHAFT.ShaftGrout_Offset
+                    If soz <= LimitL Then
+                        dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+                    End If
+                Else
+                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+
+                End If
+            End If
+
+
+            If lunit.HasFins Then
+                If FinConfig IsNot Nothing Then
+                    Dim L = uSHAFT.GetLength
+                    Dim pinStart As Double = lunit.CoatingModel.GetLstart(L, BinaryResources.GetInt(8))
+                    If pinStart >= BinaryResources.GetInt(8) Then
+                        If soz >= pinStart And soz <= pinStart + FinConfig.GetLength(uPROJECT.ProjectInfo.Span) Then
+                            Dim pwe As Double = FinConfig.ReturnFinAtDepth(soz, uPROJECT.ProjectInfo.Scale, lunit.CoatingModel.Offset, False)
+                            Dim PEXT As Double = FinConfig.ReturnPerimeterFull(dps, pwe)
+                            Dim Pfins As Double = FinConfig.ReturnPerimeterArroundFins(dps, pwe)
+
+                            dps = Math.Min(PEXT, Pfins) / BinaryResources.GetDouble(10)
+                        End If
+                    End If
+                End If
+            End If
+
+            Return dps
+
+        End Function
+
+
+        Public Function GetFinEffectiveDepthAtPosition(ByRef pFin As PileFinModule.PileFinConfiguration, ByRef soz As Double, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As ProjectInfoHelper.ProjectInfo2, ByRef DeffinitnerEnd As Double, ByRef GeoLenths As Double) As Double
+            Dim dif As Double = 0
+            Dim L = GeoLenths
+            Dim pinStart As Double = lunit.CoatingModel.GetLstart(L, BinaryResources.GetInt(8))
+            If pinStart >= BinaryResources.GetInt(8) Then
+                If soz >= pinStart And soz <= pinStart + pFin.GetLength(uPROJECT.Span) Then
+                    Dim pwe As Double = pFin.ReturnFinAtDepth(soz, uPROJECT.Scale, pinStart, True)
+                    dif = DeffinitnerEnd + pwe
+
+                Else
+                    Return DeffinitnerEnd
+                End If
+            Else
+                Return DeffinitnerEnd
+            End If
+
+            Return dif
+
+        End Function
+        Public Function GetFinEffectiveDepthAtPosition(ByRef pFin As PileFinModule.PileFinConfiguration, ByRef soz As Double, ByRef fininfo As PileFinModule.PileFinArrangement, ByRef uPROJECT As ProjectInfoHelper.ProjectInfo2, ByRef DeffinitnerEnd As Double, ByRef GeoLenths As Double) As Double
+            Dim dif As Double = 0
+            Dim L = GeoLenths
+            Dim pinStart As Double = fininfo.GetLstart(L, BinaryResources.GetInt(8))
+            If pinStart >= BinaryResources.GetInt(8) Then
+                If soz >= pinStart And soz <= pinStart + pFin.GetLength(uPROJECT.Span) Then
+                    Dim pwe As Double = pFin.ReturnFinAtDepth(soz, uPROJECT.Scale, pinStart, True)
+                    dif = DeffinitnerEnd + pwe
+
+                Else
+                    Return DeffinitnerEnd
+                End If
+            Else
+                Return DeffinitnerEnd
+            End If
+
+            Return dif
+
+        End Function
+        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef Pz As PileResultCopier.StressPoint, ByRef i As Integer, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As CodeTables.PileModel, Optional ByVal finConfig As PileFinModule.PileFinConfiguration = Nothing) As Double
+
+
+            '-----------------------------------------------------------
+            'INICIALITSE
+            Dim dps As Double = lunit.PipeDiameter * uPROJECT.ProjectInfo.Span 'Dp scaled  
+            Dim Af_top As Double = lunit.PipeDiameter * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span 'Af at point
+            If lunit.SectionType <> 0 Then
+                Af_top = lunit.PerimeterUser * uPROJECT.ProjectInfo.Span
+            End If
+            Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
+            If uSHAFT.ShaftIsGrouted = True Then
+                If uSHAFT.ShaftGroutLimitLength = False Then
+                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+                    If lunit.SectionType <> 0 Then
+                        If lunit.PipeDiameter >= uSHAFT.ShaftGroutDiameter Then
+                            Af_top = lunit.PerimeterUser * uPROJECT.ProjectInfo.Span
+                        End If
+                    Else
+                        Af_top = dps * BinaryResources.GetDouble(10)
+                    End If
+                Else
+
+
+                    Dim LimitL As Double = uSHAFT.Lfix + uSHAFT.Lfree - uSHAFT.ShaftGrout_Offset
+                    If soz <= LimitL Then
+                        dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+                        If lunit.SectionType <> 0 Then
+                            If lunit.PipeDiameter >= uSHAFT.ShaftGroutDiameter Then
+                                Af_top = lunit.PerimeterUser * uPROJECT.ProjectInfo.Span
+                            Else
+                                Af_top = dps * BinaryResources.GetDouble(10)
+                            End If
+                        Else
+                            Af_top = dps * BinaryResources.GetDouble(10)
+                        End If
+                    End If
+                End If
+            End If
+
+            If lunit.HasExternalPipe = True Then
+                If soz <= uSHAFT.Lexternal Then
+                    dps = lunit.ExternalPipe.Dp
+                    Af_top = Math.Max(Af_top, BinaryResources.GetDouble(10) * lunit.ExternalPipe.Dp * uPROJECT.ProjectInfo.Span)
+                End If
+            End If
+
+            If lunit.HasExternalRC = True Then
+                If soz <= uSHAFT.Lexternal Then
+                    dps = lunit.ConcreteSection.Height
+                    Af_top = lunit.ConcreteSection.Height * BinaryResources.GetDouble(10) * uPROJECT.ProjectInfo.Span
+                End If
+            End If
+
+            If lunit.HasFins Then
+                If finConfig IsNot Nothing Then
+
+
+                    dps = Math.Max(dps, uSHAFT.ShaftGroutDiameter * uPROJECT.ProjectInfo.Span)
+
+
+                    Dim LshaftGeo = uSHAFT.GetLength
+                    Dim pinStart As Double = lunit.CoatingModel.GetLstart(LshaftGeo, BinaryResources.GetInt(8))
+                    If pinStart >= BinaryResources.GetInt(8) Then
+                        If soz >= pinStart And soz <= pinStart + finConfig.GetLength(uPROJECT.ProjectInfo.Span) Then
+                            Dim pwe As Double = finConfig.ReturnFinAtDepth(soz, uPROJECT.ProjectInfo.Scale, pinStart, False)
+                            If pwe > BinaryResources.GetDouble(8) Then
+
+                                Dim PEXT As Double = finConfig.ReturnPerimeterFull(dps, pwe)
+                                Dim Pfins As Double = finConfig.ReturnPerimeterArroundFins(dps, pwe)
+
+                                Af_top = Math.Min(PEXT, Pfins)
+                            End If
+                        End If
+                    End If
+                End If
+            End If
+
+            Return Af_top
+
+
+        End Function
+
+
+        ''' <summary>
+        ''' Sets shaft diameter or shaft grout diameter at any given stress point NON HELICAL
+        ''' </summary>
+        ''' <param name="Pz"></param>
+        ''' <param name="uSHAFT"></param>
+        ''' <remarks></remarks>
+        Public Sub Set_Dshaft_AtStressPointsNH(ByRef Pz As PileResultCopier.StressPoint, ByRef uSHAFT As CodeTables.PileModel)
+            Dim i0 As Integer = Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
+
+            For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
+                Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
+                Dim sozi As Single
+                Dim j As Integer, k As Integer
+                For j = BinaryResources.GetInt(0) To uSHAFT.Sections.Count
+                    If uSHAFT.Sections(j - BinaryResources.GetInt(0)).isWithIn(soz) Then
+                        k = j - BinaryResources.GetInt(0)
+                        Exit For
+                    End If
+                Next
+                Pz.i(i) = NonHelicalSections(uSHAFT.Sections(k).NonHelicalIndex).Dp
+                sozi = CType((soz - uSHAFT.Sections(k).Li) / uSHAFT.Sections(k).dL, Single)
+
+                If uSHAFT.Sections(k).IsTampered Then
+                    Pz.i(i) = NonHelicalSections(uSHAFT.Sections(k).NonHelicalIndex).getDside(sozi, uSHAFT.Sections(k).PreviousSection, True)
+                End If
+
+
+            Next
+        End Sub
+        ''' <summary>
+        ''' Sets shaft diameter or shaft grout diameter at any given stress point
+        ''' </summary>
+        ''' <param name="Pz"></param>
+        ''' <param name="uSHAFT"></param>
+        ''' <remarks></remarks>
+        Public Sub Set_XYwidthsStressPointsNH(ByRef Pz As PileResultCopier.StressPoint, ByRef uSHAFT As CodeTables.PileModel, ByRef Zalluv As ProjectInfoHelper.ProjectInfo2)
+            Dim i0 As Integer = Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
+
+            Dim DopennCalc As New List(Of Double)
+            Dim HopenCalc As New List(Of Double)
+            For s = 0 To NonHelicalSections.Count - 1
+                Dim sread As SectionModule.ConcreteSection = NonHelicalSections(s)
+                If sread IsNot Nothing Then
+
+
+                    Select Case sread.Type
+                        Case geo_LibCPP.shapeTypes.ArbitraryFromFile
+                            Dim BFw = sread.FlangeWidth * Zalluv.Span
+                            Dim H = sread.Height * Zalluv.Span
+                            DopennCalc.Add(BFw)
+                            HopenCalc.Add(H)
+
+                        Case geo_LibCPP.shapeTypes.RectangleHollow
+                            Dim BFw = sread.FlangeWidth * Zalluv.Span
+                            Dim H = sread.Height * Zalluv.Span
+                            DopennCalc.Add(BFw)
+                            HopenCalc.Add(H)
+                        Case geo_LibCPP.shapeTypes.HSectionExtruded
+                            If sread.SteelBeams(BinaryResources.GetInt(1)).BM.Type = DeepEx.BiMaterialSectionType.Circular Or sread.SteelBeams(BinaryResources.GetInt(1)).BM.Type = DeepEx.BiMaterialSectionType.CircularHollow Then
+                                Dim BFw = sread.SteelBeams(BinaryResources.GetInt(1)).BM.D * Zalluv.Span
+                                Dim H = sread.SteelBeams(BinaryResources.GetInt(1)).BM.D * Zalluv.Span
+                                DopennCalc.Add(BFw)
+                                HopenCalc.Add(H)
+                            Else
+                                Dim BFw = sread.SteelBeams(BinaryResources.GetInt(1)).BM.bf * Zalluv.Span
+                                Dim H = sread.SteelBeams(BinaryResources.GetInt(1)).BM.D * Zalluv.Span
+                                DopennCalc.Add(BFw)
+                                HopenCalc.Add(H)
+                            End If
+                        Case Else
+                            Dim BFw = sread.Height * Zalluv.Span
+                            Dim H = sread.Height * Zalluv.Span
+                            DopennCalc.Add(BFw)
+                            HopenCalc.Add(H)
+                    End Select
+
+                End If
+            Next
+
+
+
+            For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
+                Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
+                Dim sozi As Single
+                Dim j As Integer, k As Integer
+                For j = BinaryResources.GetInt(0) To uSHAFT.Sections.Count
+                    If uSHAFT.Sections(j - BinaryResources.GetInt(0)).isWithIn(soz) Then
+                        k = j - BinaryResources.GetInt(0)
+                        Exit For
+                    End If
+                Next
+
+                sozi = CType((soz - uSHAFT.Sections(k).Li) / uSHAFT.Sections(k).dL, Single)
+
+                If uSHAFT.Sections(k).IsTampered Then
+                    Dim DW2 As Double = DopennCalc(uSHAFT.Sections(k).NonHelicalIndex)
+                    Dim H2 As Double = HopenCalc(uSHAFT.Sections(k).NonHelicalIndex)
+
+                    Dim DW1 As Double = DopennCalc(uSHAFT.Sections(k).PreviousSection)
+                    Dim H1 As Double = HopenCalc(uSHAFT.Sections(k).PreviousSection)
+
+                    Pz.m(i) = DW1 + (DW2 - DW1) * sozi
+                    Pz.n(i) = H1 + (H2 - H1) * sozi
+
+                Else
+                    Pz.m(i) = DopennCalc(uSHAFT.Sections(k).NonHelicalIndex)
+                    Pz.n(i) = HopenCalc(uSHAFT.Sections(k).NonHelicalIndex)
+
+                End If
+
+
+            Next
+
+            If uSHAFT.MyFins.Count > BinaryResources.GetInt(1) Then
+                Dim ShaftLength = uSHAFT.GetLength
+
+                For Each fin In uSHAFT.MyFins
+                    Dim iFinConfig = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, fin.ConfigTag)
+                    If iFinConfig >= BinaryResources.GetInt(1) Then
+                        Dim FinConfig As PileFinModule.PileFinConfiguration = Project3D.PileFinConfigs(iFinConfig).Clone(True)
+                        Dim pinStart As Double = fin.GetLstart(ShaftLength, BinaryResources.GetInt(8))
+                        Dim pinEN As Double = pinStart + FinConfig.GetLength(Project3D.GeneralInfo.Span)
+                        If pinStart >= BinaryResources.GetInt(8) Then
+
+
+                            For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
+                                Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
+                                Pz.j(i) = BinaryResources.GetInt(8)
+                                If soz >= pinStart And Not soz >= pinEN Then
+                                    Dim Deffinitner As Double = GetFinEffectiveDepthAtPosition(FinConfig, soz, fin, Project3D.GeneralInfo, BinaryResources.GetInt(8), ShaftLength)
+                                    Deffinitner *= Project3D.GeneralInfo.Span
+                                    Dim MX_y = Pz.n(i)
+                                    Dim MY_W = Pz.m(i)
+                                    Dim Feffective As Double = (BinaryResources.GetDouble(11)) * Deffinitner + MX_y
+                                    Dim FeffectiveY As Double = (BinaryResources.GetDouble(11)) * Deffinitner + MY_W
+
+                                    Pz.j(i) = Feffective
+
+                                    If FinConfig.NPLATES = BinaryResources.GetInt(3) Then
+                                        Dim fy_x As Double = Math.Abs(Feffective * Math.Cos(RAD(fin.THETA_DEG)))
+                                        Dim fx_y As Double = Math.Abs(FeffectiveY * Math.Sin(RAD(fin.THETA_DEG)))
+                                        Pz.m(i) = Math.Max(Pz.m(i), fy_x)
+                                        Pz.n(i) = Math.Max(Pz.n(i), fx_y)
+                                    Else
+                                        Dim Ostart As Double = RAD(fin.THETA_DEG)
+                                        Dim angleStep As Double = BinaryResources.GetDouble(397) / FinConfig.NPLATES
+                                        Dim Fy_x As Double = BinaryResources.GetDouble(8)
+                                        Dim Fx_y As Double = BinaryResources.GetDouble(8)
+                                        Dim Fy_xMin As Double
+                                        Dim Fy_xMax As Double
+                                        Dim Fx_yMin As Double
+                                        Dim Fx_yMax As Double
+
+                                        Dim usedfeff As Double = Deffinitner
+                                        For ip = BinaryResources.GetInt(0) To FinConfig.NPLATES
+
+                                            If Math.Abs(Math.Cos(Ostart)) >= BinaryResources.GetDouble(743) Then
+                                                usedfeff = Feffective
+                                            Else
+                                                usedfeff = FeffectiveY
+                                            End If
+                                            Fy_x = (BinaryResources.GetDouble(17)) * usedfeff * Math.Cos(Ostart)
+                                            Fx_y = (BinaryResources.GetDouble(17)) * usedfeff * Math.Sin(Ostart)
+                                            Fy_xMin = Math.Min(Fy_x, Fy_xMin)
+                                            Fy_xMax = Math.Max(Fy_x, Fy_xMax)
+                                            Fx_yMin = Math.Min(Fx_y, Fx_yMin)
+                                            Fx_yMax = Math.Max(Fx_y, Fx_yMax)
+                                            Ostart += angleStep
+                                        Next
+                                        Pz.m(i) = Math.Max(Pz.m(i), Math.Abs(Fy_xMax - Fy_xMin))
+                                        Pz.n(i) = Math.Max(Pz.n(i), Math.Abs(Fx_yMax - Fx_yMin))
+
+                                    End If
+
+                                End If
+
+
+                            Next
+
+                        End If
+                    End If
+
+                Next
+
+            End If
+
+        End Sub
+
+        ''' <summary>
+        ''' Sets shaft diameter or shaft grout diameter at any given stress point for stone columns 
+        ''' </summary>
+        ''' <param name="Pz"></param>
+        ''' <param name="uSHAFT"></param>
+        ''' <remarks></remarks>
+        Public Sub Set_Dshaft_AtStressPointsStoneColumns(ByRef Pz As PileResultCopier.StressPoint, ByRef uSHAFT As CodeTables.PileModel)
+            Dim i0 As Integer = Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
+
+            For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
+                Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
+                Dim sozi As Single
+                Dim j As Integer, k As Integer
+                For j = BinaryResources.GetInt(0) To uSHAFT.Sections.Count
+                    If uSHAFT.Sections(j - BinaryResources.GetInt(0)).isWithIn(soz) Then
+                        k = j - BinaryResources.GetInt(0)
+                        Exit For
+                    End If
+                Next
+                Pz.i(i) = Project3D.StoneColumnSections(uSHAFT.Sections(k).NonHelicalIndex).Diameter
+                sozi = CType((soz - uSHAFT.Sections(k).Li) / uSHAFT.Sections(k).dL, Single)
+
+                If uSHAFT.Sections(k).IsTampered Then
+                    Pz.i(i) = Project3D.StoneColumnSections(uSHAFT.Sections(k).NonHelicalIndex).getDside(sozi, uSHAFT.Sections(k).PreviousSection, True)
+                End If
+
+
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Sets shaft diameter or shaft grout diameter at any given stress point for stone columns 
+        ''' </summary>
+        ''' <param name="Pz"></param>
+        ''' <param name="uSHAFT"></param>
+        ''' <remarks></remarks>
+        Public Sub Set_XYwidthsStressPointsStoneColumns(ByRef Pz As PileResultCopier.StressPoint, ByRef uSHAFT As CodeTables.PileModel, ByRef Zalluv As ProjectInfoHelper.ProjectInfo2)
+            Dim i0 As Integer = Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
+
+            Dim DopennCalc As New List(Of Double)
+            Dim HopenCalc As New List(Of Double)
+
+            For Each sColumn In Project3D.StoneColumnSections
+
+                DopennCalc.Add(sColumn.Diameter)
+                HopenCalc.Add(sColumn.Diameter)
+
+            Next
+
+
+
+            For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
+                Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
+                Dim sozi As Single
+                Dim j As Integer, k As Integer
+                For j = BinaryResources.GetInt(0) To uSHAFT.Sections.Count
+                    If uSHAFT.Sections(j - BinaryResources.GetInt(0)).isWithIn(soz) Then
+                        k = j - BinaryResources.GetInt(0)
+                        Exit For
+                    End If
+                Next
+
+                sozi = CType((soz - uSHAFT.Sections(k).Li) / uSHAFT.Sections(k).dL, Single)
+
+                If uSHAFT.Sections(k).IsTampered Then
+                    Dim DW2 As Double = DopennCalc(uSHAFT.Sections(k).NonHelicalIndex)
+                    Dim H2 As Double = HopenCalc(uSHAFT.Sections(k).NonHelicalIndex)
+
+                    Dim DW1 As Double = DopennCalc(uSHAFT.Sections(k).PreviousSection)
+                    Dim H1 As Double = HopenCalc(uSHAFT.Sections(k).PreviousSection)
+
+                    Pz.m(i) = DW1 + (DW2 - DW1) * sozi
+                    Pz.n(i) = H1 + (H2 - H1) * sozi
+
+                Else
+                    Pz.m(i) = DopennCalc(uSHAFT.Sections(k).NonHelicalIndex)
+                    Pz.n(i) = HopenCalc(uSHAFT.Sections(k).NonHelicalIndex)
+
+                End If
+
+
+            Next
+
+        End Sub
+
+        ''' <summary>
+        ''' Sets shaft diameter or shaft grout diameter at any given stress point
+        ''' </summary>
+        ''' <param name="Pz"></param>
+        ''' <param name="lunit"></param>
+        ''' <param name="uSHAFT"></param>
+        ''' <param name="uPROJECT"></param>
+        ''' <remarks></remarks>
+        Public Sub Set_Dshaft_AtStressPoints(ByRef Pz As PileResultCopier.StressPoint, ByRef lunit As CodeTables.HelicalAnchor, ByRef uPROJECT As SummaryTableBuilder.DesignSection, ByRef uSHAFT As CodeTables.PileModel, ExtRC As Boolean, FinningCalculationsOn As Boolean)
+            Dim i0 As Integer = Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)), i As Integer
+
+            Dim Finconfig As PileFinModule.PileFinConfiguration = Nothing
+            If lunit.HasFins And FinningCalculationsOn Then
+                Dim iFinConfig = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, lunit.CoatingModel.ConfigTag)
+                Finconfig = Project3D.PileFinConfigs(iFinConfig)
+            End If
+
+            If Finconfig Is Nothing Then
+                For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
+                    Pz.i(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, ExtRC, Nothing) * uPROJECT.ProjectInfo.Scale
+                    Pz.j(i) = BinaryResources.GetDouble(8)
+                    Pz.m(i) = Pz.i(i)
+                    Pz.n(i) = Pz.i(i)
+                Next
+            Else
+                Dim ShaftLength = uSHAFT.GetLength
+                Dim pinStart As Double = lunit.CoatingModel.GetLstart(ShaftLength, BinaryResources.GetDouble(8))
+                Dim pinEN As Double = pinStart + Finconfig.GetLength(uPROJECT.ProjectInfo.Span)
+                If pinStart >= BinaryResources.GetDouble(8) Then
+
+
+                    For i = BinaryResources.GetInt(1) To i0 Step BinaryResources.GetInt(0)
+                        Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
+                        Pz.i(i) = Return_ShaftGroutDiameterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, ExtRC, Nothing) * uPROJECT.ProjectInfo.Scale
+                        Pz.j(i) = BinaryResources.GetDouble(8)
+                        If soz < pinStart Or Not soz < pinEN Then
+                            Pz.m(i) = Pz.i(i)
+                            Pz.n(i) = Pz.i(i)
+                        Else
+                            'Do into the parts
+
+                            Pz.m(i) = Pz.i(i)
+                            Pz.n(i) = Pz.i(i)
+                            Dim Deffinitner As Double = GetFinEffectiveDepthAtPosition(Finconfig, soz, lunit, uPROJECT.ProjectInfo, Pz.i(i), ShaftLength)
+                            Dim I_V As Double = Return_ShaftGroutDiameterAtPoint(Pz, i, lunit, uPROJECT, uSHAFT, ExtRC, Finconfig)
+                            Pz.j(i) = I_V * uPROJECT.ProjectInfo.Scale
+                            If Finconfig.NPLATES = BinaryResources.GetInt(3) Then
+                                Dim MX_y = BinaryResources.GetDouble(11) * Deffinitner + Pz.i(i)
+                                Dim fy_x As Double = Math.Abs(MX_y * Math.Cos(RAD(lunit.CoatingModel.THETA_DEG)))
+                                Dim fx_y As Double = Math.Abs(MX_y * Math.Sin(RAD(lunit.CoatingModel.THETA_DEG)))
+                                Pz.m(i) = Math.Max(Pz.m(i), fy_x)
+                                Pz.n(i) = Math.Max(Pz.n(i), fx_y)
+                            Else
+                                Dim Ostart As Double = RAD(lunit.CoatingModel.THETA_DEG)
+                                Dim angleStep As Double = BinaryResources.GetDouble(397) / Finconfig.NPLATES
+                                Dim M_X As Double = 0.0
+                                Dim M_Y As Double = 0.0
+                                Dim M_XMin As Double
+                                Dim M_XMax As Double
+                                Dim M_YMin As Double
+                                Dim M_YMax As Double
+                                For ip = BinaryResources.GetInt(0) To Finconfig.NPLATES
+                                    M_X = (BinaryResources.GetDouble(17)) * Deffinitner * Math.Cos(Ostart)
+                                    M_Y = (BinaryResources.GetDouble(17)) * Deffinitner * Math.Sin(Ostart)
+                                    M_XMin = Math.Min(M_X, M_XMin)
+                                    M_XMax = Math.Max(M_X, M_XMax)
+                                    M_YMin = Math.Min(M_Y, M_YMin)
+                                    M_YMax = Math.Max(M_Y, M_YMax)
+                                    Ostart += angleStep
+                                Next
+                                Pz.m(i) = Math.Max(Pz.m(i), Math.Abs(M_XMax - M_XMin))
+                                Pz.n(i) = Math.Max(Pz.n(i), Math.Abs(M_YMax - M_YMin))
+
+                            End If
+                        End If
+
+
+                    Next
+
+                End If
+
+
+            End If
+
+        End Sub
+
+    End Class
+
+End Module

@@ -1,0 +1,328 @@
+Imports System.Math
+
+Partial Module PileAnalysisModule4
+
+
+    '''<summary> Class containing Overall Pile Analysis parameters which change from one analysis to the other.
+    '''This approach means that only one instance of this class existsin the project</summary>
+    Partial Public Class PileAnalyzer
+
+#Region "Public Properties"
+
+#End Region
+
+#Region "Shaft and Tip Functions"
+
+        ''' <summary>
+        ''' Reurn Sum of CYLINDR CIRCUMFERENCE for GEO capacity. The Cylinder diameter is determined by element diameter
+        ''' </summary>
+        ''' <param name="ModelPileInfo"></param>
+        ''' <param name="ProjectGeneralInfo"></param>
+        ''' <param name="PileResults"></param>
+        ''' <returns></returns>
+        ''' <remarks>Although PileResults parameter logically should NOT be "Ref", 
+        ''' I am forced to use it because calculation time over float is too long</remarks>
+        Public Function Return_CylinderGEO(ByRef ModelPileInfo As CodeTables.HelicalAnchor,
+                                               ByRef ProjectGeneralInfo As SummaryTableBuilder.DesignSection,
+                                               ByRef PileResults As PileResultCopier.StressPoint,
+                                               ByRef pileModel As CodeTables.PileModel) As Double
+
+            Dim k As Integer
+            Dim n As Integer
+            Dim i As Integer
+            Dim L() As Double
+            Dim De() As Double
+            Dim kkk As Integer
+            Dim Pex() As Double
+            Dim PexExt() As Double
+
+            Dim DBase As Double
+            Dim DexternalPipe As Double
+
+            Dim Dgrout As Double
+            Dim Lgrout As Double
+
+            Return_CylinderGEO = 0
+
+            n = pileModel.HelixPlates.GetUpperBound(0)
+            If n <> 0 Then
+                If pileModel.HelixPlates(n).IsEnabled = True Then
+                    If Sqrt((pileModel.HelixPlates(n).PositionX - pileModel.HelixPlates(n - 1).PositionX) ^ 2 + (pileModel.HelixPlates(n).TopElevation - pileModel.HelixPlates(n - 1).TopElevation) ^ 2 + (pileModel.HelixPlates(n).PositionY - pileModel.HelixPlates(n - 1).PositionY) ^ 2) > pileModel.HelixPlates(n).Depth * 5 * ProjectGeneralInfo.ProjectInfo.x Then
+                        n = n - 1
+                    End If
+                End If
+
+                k = PileResults.ZCoord.GetUpperBound(0)
+
+                ReDim Pex(k)
+                ReDim PexExt(k)
+                ReDim L(n)
+                ReDim De(n)
+
+                DBase = ModelPileInfo.PipeDiameter * ProjectGeneralInfo.ProjectInfo.x
+                Dgrout = 0
+                DexternalPipe = 0
+                If ModelPileInfo.HasExternalPipe Then
+                    DexternalPipe = ModelPileInfo.ExternalPipe.Dp * ProjectGeneralInfo.ProjectInfo.x
+                End If
+                If pileModel.ShaftIsGrouted Then
+                    Dgrout = Max(DBase, pileModel.ShaftGroutDiameter * ProjectGeneralInfo.ProjectInfo.x)
+                End If
+                If ModelPileInfo.HasExternalRC Then
+                    Dgrout = ModelPileInfo.ConcreteSection.H * ProjectGeneralInfo.ProjectInfo.x
+                End If
+
+                For kkk = n To 0 Step -1
+                    i = n - kkk
+                    L(i) = Sqrt((PileResults.XCoord(0) - pileModel.HelixPlates(kkk).PositionX) ^ 2 + (PileResults.ZCoord(0) - pileModel.HelixPlates(kkk).TopElevation) ^ 2 + (PileResults.YCoord(0) - pileModel.HelixPlates(kkk).PositionY) ^ 2)
+                    De(i) = pileModel.HelixPlates(kkk).Depth * ProjectGeneralInfo.ProjectInfo.x
+
+                    ' **************************************************************************************************
+                    Select Case pileModel.HelixPlates(kkk).Shape
+                        Case 1 'squared
+                            De(i) = 4 * De(i) / PI
+
+                        Case 2 'Rectangular
+                            De(i) = (2 * De(i) + 2 * pileModel.HelixPlates(kkk).Width * ProjectGeneralInfo.ProjectInfo.x) / PI
+
+                        Case 3
+                            De(i) = 2 * (pileModel.HelixPlates(kkk).Bext + 0.917 * (pileModel.HelixPlates(kkk).Width + pileModel.HelixPlates(kkk).Bext) * ProjectGeneralInfo.ProjectInfo.x) / PI
+
+                    End Select
+                Next
+
+                Lgrout = 0
+                If pileModel.ShaftIsGrouted And pileModel.ShaftGroutLimitLength Then
+                    Lgrout = StressPointDistanceFromStart(k, PileResults) - pileModel.ShaftGrout_Offset
+                End If
+                If ModelPileInfo.HasExternalRC Then
+                    Lgrout = pileModel.Lexternal
+                End If
+
+                'Find Pex() in METERS!!!
+                For i = 0 To k
+                    Pex(i) = StressPointDistanceFromStart(i, PileResults)
+                    If Pex(i) < L(0) Then
+                        PexExt(i) = DBase
+                    ElseIf Round(Pex(i), 15) = Round(L(0), 15) Then
+                        PexExt(i) = De(0)
+                    ElseIf Pex(i) >= L(n) Then
+                        PexExt(i) = De(n)
+                    Else
+                        Call GeometryHelpers.Find_VALatX(L, De, Pex(i), PexExt(i), 0)
+                    End If
+                    PexExt(i) = Max(PexExt(i), DBase)
+
+                    If ModelPileInfo.HasExternalPipe AndAlso Pex(i) <= pileModel.Lexternal Then
+                        PexExt(i) = Max(PexExt(i), DexternalPipe)
+                    End If
+
+                    If pileModel.ShaftIsGrouted Then
+                        If pileModel.ShaftGroutLimitLength Then
+                            If Pex(i) <= Lgrout Then
+                                PexExt(i) = Max(PexExt(i), Dgrout)
+                            End If
+                        Else
+                            PexExt(i) = Max(PexExt(i), Dgrout)
+                        End If
+                    End If
+
+                    If ModelPileInfo.HasExternalRC AndAlso Pex(i) <= Lgrout Then
+                        PexExt(i) = Dgrout
+
+                    End If
+
+                    PileResults.l(i) = PexExt(i) * ProjectGeneralInfo.ProjectInfo.z
+                Next i
+
+                Pex(0) = 0.0
+                Pex(k) = pileModel.Lfix + pileModel.Lfree
+                PexExt(k) = Max(De(n), DBase)
+                PileResults.l(k) = PexExt(k) * ProjectGeneralInfo.ProjectInfo.z
+
+                Dim Stic() As Double = New Double(k) {}
+                Dim pex2() As Double = New Double(k) {}
+
+                pex2(0) = 0.0
+
+                For i = 1 To k
+                    pex2(i) = GeometryHelpers.FindAnglefromX(Pex(i - 1), PexExt(i - 1) / 2, Pex(i), PexExt(i) / 2)
+                Next
+
+                For i = 0 To k
+                    Stic(i) = PexExt(i) * PileResults.k(i) * PI * Abs(Cos(pex2(i)))
+                Next
+
+                Return_CylinderGEO = GeometryHelpers.Integral_Array(Pex, Stic, L(0), L(n))
+            End If
+
+        End Function
+
+        Public Function SetTipPlate_StrengthsNH(
+                ByRef pile As CountryLookup.ProjectModel,
+                ByVal i3 As Integer,
+                ByRef SoilData As StageListHelpers.StageSettings,
+                ByRef SoilParameters As Calculations.Tieback,
+                ByRef ModelPileInfo As CodeTables.PileModel,
+                ByRef PileType As BoringHelpers.Boring,
+                ByRef ZoneData As FlowBoundaryHelpers.AnalysisOptions,
+                ByVal ZoneCounter As Integer,
+                ByRef ZoneFailureWedgeSoilAtLayerInfo As List(Of EarthPressure.SoilLayer2),
+                ByRef ObliqueLoadFactors As SoilCodeDefaults.SoilCodeSet,
+                ByRef ro As SummaryTableBuilder.DesignSection,
+                ByRef AtoCritical As Double,
+                ByRef DisturbConst As Double,
+                ByRef RembSoil As Double,
+                ByRef NominalLoadRotated As Boolean,
+                ByRef IsRemoldedParameters As Boolean,
+                ByRef ULTFEMAnalysis As PileAnalysisModule3.PileAnalysisSettings,
+                ByRef PileFEMResults As PileResultCopier.PileAnalysis,
+                Optional ByVal ULU_Reduction_Factor As Double = 1.0) As Double
+
+            Dim Ntipb As Double
+            Dim Alpha As Double
+
+            ModelPileInfo.IncludeShaftFriction = ULTFEMAnalysis.IncludeShaftFriction
+            Ntipb = Exp(PI * Tan(Alpha))
+
+            Dim PileAngle As Double
+            Dim PileAnglePlan As Double
+            Dim pileBase_X As Double
+            Dim pileBase_Z As Double
+            Dim pileBase_Y As Double
+            Dim CurrentTipLoad As Double = AtoCritical
+
+            RembSoil = 0
+
+            PileAngle = ModelPileInfo.Angle * PI * 2 / 360                                  'Angle is in DEG!
+            Dim absAngle As Double = Tan(ModelPileInfo.Angle * PI * 2 / 360)
+            PileAnglePlan = ModelPileInfo.AnglePlan * PI * 2 / 360
+
+            pileBase_X = ModelPileInfo.CoordX - (ModelPileInfo.Lfix + ModelPileInfo.Lfree) * Cos(PileAngle) * Cos(PileAnglePlan)
+            pileBase_Z = ModelPileInfo.CoordZ - (ModelPileInfo.Lfix + ModelPileInfo.Lfree) * Sin(PileAngle)
+            pileBase_Y = ModelPileInfo.CoordY - (ModelPileInfo.Lfix + ModelPileInfo.Lfree) * Cos(PileAngle) * Sin(PileAnglePlan)
+            PileFEMResults.bh.PositionX = pileBase_X
+            PileFEMResults.bh.TopElevation = pileBase_Z
+            PileFEMResults.bh.PositionY = pileBase_Y
+
+            If ModelPileInfo.UseBelledCaisson Then
+                PileFEMResults.bh.CorrectionFactor = Max(PI * ModelPileInfo.BelledDiam ^ 2 / 4, CDbl(CountryLookup.NonHelicalSections(ModelPileInfo.Sections(ModelPileInfo.Sections.Count - 1).NonHelicalIndex).Area(ModelPileInfo.PileTipIsPlugged) * CountryLookup.GeneralInfo.x ^ 2))
+                PileFEMResults.bh.Depth = Max(ModelPileInfo.BelledDiam * CountryLookup.GeneralInfo.z, CDbl(CountryLookup.NonHelicalSections(ModelPileInfo.Sections(ModelPileInfo.Sections.Count - 1).NonHelicalIndex).BaseDiam))
+
+            Else
+                If ModelPileInfo.PileInstallMethod = 3 And ModelPileInfo.PileTipIsPlugged = True Then
+                    PileFEMResults.bh.CorrectionFactor = CountryLookup.NonHelicalSections(ModelPileInfo.Sections(ModelPileInfo.Sections.Count - 1).NonHelicalIndex).Area(ModelPileInfo.PileTipIsPlugged) * CountryLookup.GeneralInfo.x ^ 2
+                Else
+                    PileFEMResults.bh.CorrectionFactor = CountryLookup.NonHelicalSections(ModelPileInfo.Sections(ModelPileInfo.Sections.Count - 1).NonHelicalIndex).Area(ModelPileInfo.PileTipIsPlugged) * CountryLookup.GeneralInfo.x ^ 2
+                End If
+                PileFEMResults.bh.Depth = CountryLookup.NonHelicalSections(ModelPileInfo.Sections(ModelPileInfo.Sections.Count - 1).NonHelicalIndex).BaseDiam
+
+            End If
+
+            If ModelPileInfo.Section Is Nothing Then ModelPileInfo.Section = New CodeTables.HelixPlate2
+            ModelPileInfo.Section.Depth = PileFEMResults.bh.Depth
+            ModelPileInfo.Section.Allowance = PileFEMResults.bh.CorrectionFactor
+            ModelPileInfo.Section.PositionX = PileFEMResults.bh.PositionX
+            ModelPileInfo.Section.TopElevation = PileFEMResults.bh.TopElevation
+            ModelPileInfo.Section.PositionY = PileFEMResults.bh.PositionY
+
+            PileFEMResults.bh.Pitch = 0
+
+            Dim TipPressure As Double
+
+            If ULTFEMAnalysis.IncludeTipResistance = True Then
+
+                PileFEMResults.bh.StageCapacities(i3) = CalculatePlateCapGEO_ULT(PileFEMResults.bh, i3, SoilData, ZoneData, PileType, ZoneFailureWedgeSoilAtLayerInfo, ObliqueLoadFactors, ro, NominalLoadRotated, ModelPileInfo, TipPressure, PileFEMResults.bh.MyXML(i3), "", ULTFEMAnalysis, ModelPileInfo, False, 1, pile)
+
+                If ObliqueLoadFactors.IsActive6 And ObliqueLoadFactors.Cases(0).RiskBasedMethodForPileCapacity = 0 Then
+                    Dim itempSoilCodePileType As Integer = ro.Return_SoilCodePileType(i3, ro, ModelPileInfo.PileInstallMethod)
+
+                    CurrentTipLoad = 1.0 / ObliqueLoadFactors.Reinforcements(itempSoilCodePileType).Return_TipResist(PileFEMResults.bh.StageSoilLayers(i3).SoilType, itempSoilCodePileType)
+
+                    PileFEMResults.bh.MyXML(i3).Add_SimpleEqual(" Value for 'q min'" & GeometryHelpers.ConfigTextNine, "q min =", CStr(Round(AtoCritical, 2)), PileFEMResults.bh.StageSoilLayers(i3).Name)
+
+                End If
+
+                PileFEMResults.bh.StageLoads(i3) = PileFEMResults.bh.StageCapacities(i3) / CurrentTipLoad
+
+                PileFEMResults.bh.MyXML(i3).Add_TwoParameterFractionExtended("#",
+                                                                            "\eta_{min}",
+                                                                            ", ",
+                                                                            "Q_{tip}",
+                                                                            "",
+                                                                            GeometryHelpers.ConfigTextNine,
+                                                                            "/",
+                                                                            "",
+                                                                            CStr(Math.Round(PileFEMResults.bh.StageLoads(i3), CountryLookup.Project3D.GeneralInfo.RoundingDigits)),
+                                                                            CountryLookup.GeneralInfo.b,
+                                                                            Math.Round(PileFEMResults.bh.StageCapacities(i3), CountryLookup.Project3D.GeneralInfo.RoundingDigits),
+                                                                            0.0,
+                                                                            0.0,
+                                                                            Math.Round(CurrentTipLoad, 2))
+            Else
+                PileFEMResults.bh.StageLoads(i3) = 0.0
+                PileFEMResults.bh.StageCapacities(i3) = 0.0
+            End If
+
+            If ULTFEMAnalysis.ConsiderCustomTipResponse Then
+
+                Dim Multiply As Double = 1.0
+                Dim MultiplyExt As Double = 1.0
+
+                Multiply = ULTFEMAnalysis.mTipBaseResistance
+                MultiplyExt = ULTFEMAnalysis.mTipBaseResistance
+
+                If Multiply <> 1.0 Then
+                    PileFEMResults.bh.MyXML(i3).Add_SimpleText("User Defined Factor of tip load")
+                    PileFEMResults.bh.MyXML(i3).Add_SimpleEqual("Factor - initial", "f =", CStr(Round(Multiply, 2)), "")
+
+                    Dim PreviousStrength As Double = PileFEMResults.bh.StageCapacities(i3)
+                    PileFEMResults.bh.StageCapacities(i3) *= Multiply
+                    PileFEMResults.bh.StageLengths(i3) *= MultiplyExt
+                    PileFEMResults.bh.MyXML(i3).Add_TwoParameterMultiply("#", "Q_{tip}", CStr(Round(PreviousStrength, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), "", "Factor - initial", "f =", CStr(Round(PileFEMResults.bh.StageCapacities(i3), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                End If
+
+            ElseIf ULTFEMAnalysis.ConsiderDisturbanceEffects Then
+                If CodeTables.PileHandler IsNot Nothing Then
+                    Dim Multiply As Double = 1.0
+                    Dim MultiplyExt As Double = 1.0
+
+                    Multiply = CodeTables.PileHandler.Return_Installation_Distrurbance(0)
+                    MultiplyExt = CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(0)
+
+                    If Multiply <> 1.0 Then
+                        PileFEMResults.bh.MyXML(i3).Add_SimpleText("Installation Disturbance")
+                        PileFEMResults.bh.MyXML(i3).Add_SimpleEqual("Factor - initial", "f =", CStr(Round(Multiply, 2)), "")
+
+                        ' we have less bearing capacity due to disturbance
+                        PileFEMResults.bh.MyXML(i3).Add_SimpleEqual("Factor - initial", "f_{INST}", CStr(Round(Multiply, 2)), "")
+
+                        Dim PreviousStrength As Double = PileFEMResults.bh.StageCapacities(i3)
+                        PileFEMResults.bh.StageCapacities(i3) *= Multiply
+                        PileFEMResults.bh.StageLengths(i3) *= MultiplyExt
+                        PileFEMResults.bh.MyXML(i3).Add_TwoParameterMultiply("#", "Q_{tip}", CStr(Round(PreviousStrength, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), "", "Factor - initial", "f =", CStr(Round(PileFEMResults.bh.StageCapacities(i3), CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+                    End If
+                End If
+            End If
+
+
+            If ULU_Reduction_Factor <> 1.0 Then
+                PileFEMResults.bh.MyXML(i3).Add_SimpleEqual("f_{ULU}" & GeometryHelpers.ConfigTextTwo, "q min =", CStr(Round(ULU_Reduction_Factor, 2)), "")
+
+                PileFEMResults.bh.MyXML(i3).Add_TwoParameterMultiply("#", " \eta", GeometryHelpers.ConfigTextTwo, "q min =", "#", " \eta", CStr(Round(PileFEMResults.bh.StageCapacities(i3) * ULU_Reduction_Factor, CountryLookup.Project3D.GeneralInfo.RoundingDigits)), CountryLookup.Project3D.GeneralInfo.b)
+
+                PileFEMResults.bh.StageCapacities(i3) *= ULU_Reduction_Factor
+                PileFEMResults.bh.StageLengths(i3) *= ULU_Reduction_Factor
+            End If
+
+            RembSoil = PileFEMResults.bh.StageLoads(i3)
+            SetTipPlate_StrengthsNH = RembSoil
+
+        End Function
+
+#End Region
+
+
+    End Class
+
+End Module

@@ -1,0 +1,282 @@
+Partial Module PileAnalysisModule4
+    Partial Public Class PileAnalyzer
+
+        Public Function SetPlate_Strengths(ByVal a As Integer, ByRef b As StageListHelpers.StageSettings, ByRef c As CodeTables.HelicalAnchor, ByRef d As Calculations.Tieback, ByRef e As CodeTables.PileModel, ByRef f As BoringHelpers.Boring, ByRef g As FlowBoundaryHelpers.AnalysisOptions, ByVal h As Integer, ByRef i As List(Of EarthPressure.SoilLayer2), ByRef j As SoilCodeDefaults.SoilCodeSet, ByRef k As SummaryTableBuilder.DesignSection, ByRef l As Double, ByRef m As Double, ByRef n As Double, ByRef o As Boolean, ByRef p As Boolean, ByRef q As CodeTables.PileModel, ByRef r As PileAnalysisModule3.PileAnalysisSettings, ByRef s As PileResultCopier.PileAnalysis, ByRef t As CountryLookup.ProjectModel, ByVal u As Boolean) As Double
+            Dim AccumDepth As Double = 0.0
+            Dim pl As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
+            e.IncludeShaftFriction = r.IncludeShaftFriction
+            Dim ii As Double
+            Dim dblQPT As Double = l
+            Dim pp, Adesnity, AhelixEffective As Double
+            n = BinaryResources.GetDouble(8)
+            pp = BinaryResources.GetDouble(8)
+            Dim str As Double
+            Dim str2nd As String
+
+            If r.UseTorqueRatingMethod = True And e.IsHelical() = True Then
+                str2nd = "Helical Capacity Based On Shaft Axial Capacity or Vessel Torque Rating"
+
+                pp = c.TipStiffness * c.TorqueRating
+                Dim strdis2tip As Double
+
+                If c.UseDifferentPlates = False Then
+                    strdis2tip = c.Helices(BinaryResources.GetInt(1)).ShaftResistance * c.Nhelix
+                Else
+                    For Jason = BinaryResources.GetInt(1) To c.Helices.Count - BinaryResources.GetInt(0)
+                        strdis2tip += c.Helices(Jason).ShaftResistance
+                    Next
+                End If
+
+                pp = Math.Min(pp, strdis2tip)
+                n = pp / l
+            Else
+                Dim bd As Double = e.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+                Dim bg As Double = e.AnglePlan * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+
+                'Top of the ground
+                Dim ptx As Double = e.CoordX - (e.Lfix + e.Lfree) * Math.Cos(bd) * Math.Cos(bg)
+                Dim ptz As Double = e.CoordZ - (e.Lfix + e.Lfree) * Math.Sin(bd)
+                Dim pty As Double = e.CoordY - (e.Lfix + e.Lfree) * Math.Cos(bd) * Math.Sin(bg)
+                s.bh.PositionX = ptx
+                s.bh.TopElevation = ptz
+                s.bh.PositionY = pty
+
+                If e.IsHelical() = True Then
+                    s.bh.CorrectionFactor = BinaryResources.GetDouble(231) * (c.PipeDiameter * CountryLookup.GeneralInfo().x) ^ BinaryResources.GetDouble(11)
+                    s.bh.Depth = c.PipeDiameter
+                Else
+                    If q.UseBelledCaisson = True Then
+                        s.bh.CorrectionFactor = Math.Max(BinaryResources.GetDouble(10) * q.BelledDiam ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15), CDbl(CountryLookup.NonHelicalSections(e.Sections(e.Sections.Count - BinaryResources.GetInt(0)).NonHelicalIndex).PileAlphaMethod(e.PileTipIsPlugged()) * (CountryLookup.GeneralInfo().x ^ BinaryResources.GetDouble(11))))
+                        s.bh.Depth = Math.Max(q.BelledDiam, CDbl(CountryLookup.NonHelicalSections(e.Sections(e.Sections.Count - BinaryResources.GetInt(0)).NonHelicalIndex).Diam))
+                    Else
+                        s.bh.CorrectionFactor = CountryLookup.NonHelicalSections(e.Sections(e.Sections.Count - BinaryResources.GetInt(0)).NonHelicalIndex).PileAlphaMethod(q.PileTipIsPlugged()) * (CountryLookup.GeneralInfo().x ^ BinaryResources.GetDouble(11))
+                        s.bh.Depth = CountryLookup.NonHelicalSections(e.Sections(e.Sections.Count - BinaryResources.GetInt(0)).NonHelicalIndex).Diam
+                    End If
+                End If
+                s.bh.Pitch = BinaryResources.GetDouble(8)
+
+                If r.IncludeTipResistance = True Then
+                    Dim StrOption As String = TextDecoder.Decode("", 63652)
+                    s.bh.StageCapacities(a) = CalculatePlateCapGEO_ULT(s.bh, a, b, g, f, i, j, k, o, e, AccumDepth, s.bh.MyXML(a), StrOption, r, q, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1), t)
+
+                    If j.IsActive6 = True Then
+                        dblQPT = BinaryResources.GetDouble(9) / j.Reinforcements(BinaryResources.GetInt(0)).Return_TipResist(pl.SoilType, BinaryResources.GetInt(0))
+                        s.bh.MyXML(a).Add_SimpleEqual("Equiv Tip Thickness" & GeometryHelpers.ConfigTextNine, "Worst Case", Math.Round(l, BinaryResources.GetInt(2)), "Under plate " & pl.Name)
+                    End If
+                    s.bh.StageLoads(a) = s.bh.StageCapacities(a) / dblQPT
+                    s.bh.MyXML(a).Add_TwoParameterFractionExtended(TextDecoder.Decode("", 63509), "Total KF", "Design KF", "New ", "", GeometryHelpers.ConfigTextNine, "QP", "", Math.Round(s.bh.StageLoads(a), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.GeneralInfo().b, Math.Round(s.bh.StageCapacities(a), CountryLookup.Project3D.GeneralInfo.RoundingDigits), BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), Math.Round(dblQPT, BinaryResources.GetInt(2)))
+
+                    n = n + s.bh.StageLoads(a)
+                Else
+                    s.bh.StageLoads(a) = BinaryResources.GetDouble(8)
+                    s.bh.StageCapacities(a) = BinaryResources.GetDouble(8)
+                End If
+                If e.Section Is Nothing Then e.Section = New CodeTables.HelixPlate2
+                e.Section.Depth = s.bh.Depth
+                e.Section.Allowance = s.bh.CorrectionFactor
+                e.Section.PositionX = s.bh.PositionX
+                e.Section.TopElevation = s.bh.TopElevation
+                e.Section.PositionY = s.bh.PositionY
+
+                'Part A1 Vertical Capacity Starts
+                If e.IsHelical() = True Then
+                    str2nd = "Shaft Axial Compression Capacity Based On Plate Capacity"
+                    If r.UseLimitingEffectiveStress = True Then
+                        str2nd += ", Limiting to Effective Stress in Grouted Area."
+                    End If
+
+                    Dim xrun As Double
+                    Dim yrun As Double
+                    Dim zrun As Double
+
+                    xrun = ptx + c.InitialOffset * Math.Cos(bd) * Math.Cos(bg)
+                    yrun = ptz + c.InitialOffset * Math.Sin(bd)
+                    zrun = pty + c.InitialOffset * Math.Cos(bd) * Math.Sin(bg)
+
+                    Dim vbInital As Integer = BinaryResources.GetInt(1)
+                    Dim intPassZmax As Integer = BinaryResources.GetInt(1)
+                    If u = True And c.HasExternalRC = True Then
+                        intPassZmax = BinaryResources.GetInt(0)
+                    End If
+                    Dim qTens As Double
+                    For vb = BinaryResources.GetInt(0) To c.Nhelix + intPassZmax
+                        Dim vbIndex As Integer = vb - BinaryResources.GetInt(0)
+                        ii = BinaryResources.GetDouble(8)
+                        Dim LExtMerge As Boolean = BinaryResources.GetInt(1) <> 0
+                        Dim IsRC As Boolean = BinaryResources.GetInt(1) <> 0
+                        'Set the appropriate length
+                        If vb > BinaryResources.GetInt(0) Then
+                            If vb <= c.Nhelix Then
+                                If c.UseDifferentPlates = True Then
+                                    vbInital = vb - BinaryResources.GetInt(0)
+                                    str = c.Helices(vbInital).Spacing
+                                    xrun += str * Math.Cos(bd) * Math.Cos(bg)
+                                    yrun += str * Math.Sin(bd)
+                                    zrun += str * Math.Cos(bd) * Math.Sin(bg)
+                                Else
+                                    str = c.Helices(BinaryResources.GetInt(1)).Spacing
+                                    xrun = ptx + ((str * (vb - BinaryResources.GetInt(0))) + c.InitialOffset) * Math.Cos(bd) * Math.Cos(bg)
+                                    yrun = ptz + ((str * (vb - BinaryResources.GetInt(0))) + c.InitialOffset) * Math.Sin(bd)
+                                    zrun = pty + ((str * (vb - BinaryResources.GetInt(0))) + c.InitialOffset) * Math.Cos(bd) * Math.Sin(bg)
+                                End If
+                            Else
+                                IsRC = BinaryResources.GetInt(0) <> 0
+                                xrun = e.CoordX - e.Lexternal * Math.Cos(bd) * Math.Cos(bg)
+                                yrun = e.CoordZ - e.Lexternal * Math.Sin(bd)
+                                zrun = e.CoordY - e.Lexternal * Math.Cos(bd) * Math.Sin(bg)
+                                If c.Nhelix + intPassZmax > BinaryResources.GetInt(0) Then
+                                    Dim BaseRCP As Double = Math.Sqrt((e.HelixPlates(vbIndex).PositionX - e.HelixPlates(vbIndex - BinaryResources.GetInt(0)).PositionX) ^ BinaryResources.GetDouble(11) + (e.HelixPlates(vbIndex).PositionY - e.HelixPlates(vbIndex - BinaryResources.GetInt(0)).PositionY) ^ BinaryResources.GetDouble(11) + (e.HelixPlates(vbIndex).TopElevation - e.HelixPlates(vbIndex - BinaryResources.GetInt(0)).TopElevation) ^ BinaryResources.GetDouble(11))
+                                    If BaseRCP >= BinaryResources.GetDouble(101) * e.HelixPlates(vbIndex).Depth * CountryLookup.Project3D.GeneralInfo.x Then LExtMerge = BinaryResources.GetInt(0) <> 0
+                                End If
+                            End If
+                        End If
+                        e.HelixPlates(vbIndex).PositionX = xrun
+                        e.HelixPlates(vbIndex).TopElevation = yrun
+                        e.HelixPlates(vbIndex).PositionY = zrun
+                        s.ar(vbIndex).PositionX = xrun
+                        s.ar(vbIndex).TopElevation = yrun
+                        s.ar(vbIndex).PositionY = zrun
+
+                        If IsRC = True Then
+                            AhelixEffective = c.ConcreteSection.A * CountryLookup.Project3D.GeneralInfo.x ^ BinaryResources.GetDouble(11)
+                        Else
+                            AhelixEffective = c.Helices(vbInital).AhelixEffective
+                        End If
+                        Adesnity = AhelixEffective
+                        ii = e.AreaLossDueToShaftGrout(c, s.ar(vbIndex), BinaryResources.GetDouble(8))
+                        Dim Ilittle As Double = e.AreaLossDueToShaftGrout(c, s.ar(vbIndex), -c.Helices(vbInital).HelixDiameter * CountryLookup.GeneralInfo().x / BinaryResources.GetDouble(17))
+
+                        s.ar(vbIndex).MyXML(a).Add_SimpleEqual(TextDecoder.Decode("", 62961), "Helix No." & vbIndex + BinaryResources.GetInt(0), Math.Round(AhelixEffective, BinaryResources.GetInt(2)), CountryLookup.Project3D.GeneralInfo.pan & "Initial Area")
+
+                        If ii > BinaryResources.GetDouble(8) Then
+                            s.ar(vbIndex).MyXML(a).Add_SimpleEqual(TextDecoder.Decode("", 62961), "Section Not Suitable for Local Corrosion or Grout Requirement. Area (ft^2)", Math.Round(ii, BinaryResources.GetInt(2)), CountryLookup.Project3D.GeneralInfo.pan & "Total Area Deducted")
+                            AhelixEffective -= ii
+                            s.ar(vbIndex).MyXML(a).Add_TwoParameterSubtract(TextDecoder.Decode("", 62961), "Helix No." & vbIndex + BinaryResources.GetInt(0), TextDecoder.Decode("", 62961), "Helix No." & vbIndex + BinaryResources.GetInt(0), TextDecoder.Decode("", 62961), "Section Not Suitable for Local Corrosion or Grout Requirement. Area (ft^2)", Math.Round(AhelixEffective, BinaryResources.GetInt(2)), CountryLookup.Project3D.GeneralInfo.pan & "Deduct Total Effective Area")
+                        End If
+                        Adesnity = AhelixEffective
+                        If Ilittle > BinaryResources.GetDouble(8) And ii = BinaryResources.GetDouble(8) Then  'The section required Local Reinforcement and will get 2 capacities
+                            s.ar(vbIndex).MyXML(a).Add_SimpleEqual(TextDecoder.Decode("", 62961), "Section Not Suitable for Local Corrosion or Grout Requirement. Area (ft^2)", Math.Round(Ilittle, BinaryResources.GetInt(2)), CountryLookup.Project3D.GeneralInfo.pan & "Total Area Deducted")
+                            Adesnity = Math.Max(AhelixEffective - Ilittle, BinaryResources.GetDouble(8))
+
+                            s.ar(vbIndex).MyXML(a).Add_TwoParameterSubtract(TextDecoder.Decode("", 62961), "Helix No." & vbIndex + BinaryResources.GetInt(0), "Reachs for the second capacity", "Helix No." & vbIndex + BinaryResources.GetInt(0), TextDecoder.Decode("", 62961), "Section Not Suitable for Local Corrosion or Grout Requirement. Area (ft^2)", Math.Round(Adesnity, BinaryResources.GetInt(2)), CountryLookup.Project3D.GeneralInfo.pan & "Deduct Total Effective Area into second Helix Capacity")
+                        End If
+                        If IsRC = False Then
+                            e.HelixPlates(vbIndex).PlateThickness = c.Helices(vbInital).HelixThickness
+                            e.HelixPlates(vbIndex).Depth = c.Helices(vbInital).HelixDiameter
+                            e.HelixPlates(vbIndex).Pitch = c.Helices(vbInital).Pitch
+                        Else
+                            e.HelixPlates(vbIndex).PlateThickness = BinaryResources.GetDouble(241)
+                            e.HelixPlates(vbIndex).Depth = c.ConcreteSection.H
+                            e.HelixPlates(vbIndex).Pitch = BinaryResources.GetDouble(8)
+                        End If
+                        e.HelixPlates(vbIndex).Allowance = AhelixEffective
+
+                        s.ar(vbIndex).PositionX = e.HelixPlates(vbIndex).PositionX
+                        s.ar(vbIndex).PositionY = e.HelixPlates(vbIndex).PositionY
+                        s.ar(vbIndex).TopElevation = e.HelixPlates(vbIndex).TopElevation
+
+                        s.ar(vbIndex).CorrectionFactor = e.HelixPlates(vbIndex).Allowance
+                        s.ar(vbIndex).IsActive4 = LExtMerge
+                        s.ar(vbIndex).Depth = e.HelixPlates(vbIndex).Depth
+                        s.ar(vbIndex).Thickness = e.HelixPlates(vbIndex).PlateThickness
+                        s.ar(vbIndex).Pitch = e.HelixPlates(vbIndex).Pitch
+
+                        Dim GonIfTIP As Boolean
+                        If r.SelectedSoilLayer >= BinaryResources.GetInt(1) Then
+                            GonIfTIP = BinaryResources.GetInt(0) <> 0
+                        End If
+
+                        Dim Ttip As Boolean = GonIfTIP
+                        If vb = BinaryResources.GetInt(0) Then
+                            Ttip = BinaryResources.GetInt(1) <> 0
+                        End If
+
+                        Dim qComp As Double = CalculatePlateCapGEO_ULT(s.ar(vbIndex), a, b, g, f, i, j, k, o, e, qTens, s.ar(vbIndex).MyXML(a), TextDecoder.Decode("", 62904) & vbIndex + BinaryResources.GetInt(0), r, q, Ttip, BinaryResources.GetInt(1), t)
+                        Dim qTensAlt As Double = qTens
+                        If GonIfTIP And vb = BinaryResources.GetInt(0) Then
+                            s.ar(vbIndex).MyXML(a).Add_SimpleText(TextDecoder.Decode("", 58505))
+                            qTensAlt = CalculatePlateCapGEO_ULT(s.ar(vbIndex), a, b, g, f, i, j, k, o, e, qTens, s.ar(vbIndex).MyXML(a), TextDecoder.Decode("", 62904) & vbIndex + BinaryResources.GetInt(0), r, q, BinaryResources.GetInt(0) <> 0, -1, t)
+                        ElseIf r.BearingCapEquation = BinaryResources.GetInt(22) Then
+                            qTensAlt = CalculatePlateCapGEO_ULT(s.ar(vbIndex), a, b, g, f, i, j, k, o, e, qTens, s.ar(vbIndex).MyXML(a), TextDecoder.Decode("", 62904) & vbIndex + BinaryResources.GetInt(0), r, q, Ttip, -1, t)
+                            qTens = qTensAlt
+                        End If
+                        If AhelixEffective > BinaryResources.GetDouble(8) And Adesnity < AhelixEffective Then
+                            s.ar(vbIndex).MyXML(a).Add_SimpleEqual(TextDecoder.Decode("", 59904), TextDecoder.Decode("", 63312), Math.Round(Adesnity / AhelixEffective, BinaryResources.GetInt(2)), TextDecoder.Decode("", 59693))
+                            qTensAlt *= Adesnity / AhelixEffective
+                            qTens *= Adesnity / AhelixEffective
+                        End If
+                        If IsRC = True Then
+                            qTens = BinaryResources.GetDouble(811)
+                            qTensAlt = qTens
+                        End If
+
+                        If r.ConsiderDisturbanceEffects AndAlso CodeTables.PileHandler IsNot Nothing Then
+                            Dim distComp As Double = BinaryResources.GetDouble(9)
+                            Dim distTens As Double = BinaryResources.GetDouble(9)
+                            distComp = CDbl(CodeTables.PileHandler.Return_Installation_Distrurbance(vbIndex))
+                            distTens = CDbl(CodeTables.PileHandler.Return_Installation_Distrurbance_Tension(vbIndex))
+                            s.ar(vbIndex).MyXML(a).Add_SimpleText(TextDecoder.Decode("", 62264))
+                            s.ar(vbIndex).MyXML(a).Add_SimpleEqual(TextDecoder.Decode("", 60366), TextDecoder.Decode("", 63577), Math.Round(distComp, BinaryResources.GetInt(2)), TextDecoder.Decode("", 58240))
+                            s.ar(vbIndex).MyXML(a).Add_SimpleEqual(TextDecoder.Decode("", 60366), TextDecoder.Decode("", 60047), Math.Round(distTens, BinaryResources.GetInt(2)), TextDecoder.Decode("", 57531))
+                            Dim origComp As Double = s.ar(vbIndex).StageCapacities(a)
+                            Dim origTens As Double = s.ar(vbIndex).StageLengths(a)
+                            s.ar(vbIndex).StageCapacities(a) *= distComp
+                            s.ar(vbIndex).StageLengths(a) *= distTens
+                            s.ar(vbIndex).MyXML(a).Add_TwoParameterMultiply("Design KF", "Plate " & vbIndex + BinaryResources.GetInt(0) & TextDecoder.Decode("", 59531), Math.Round(origComp, CountryLookup.Project3D.GeneralInfo.RoundingDigits), "", TextDecoder.Decode("", 60366), TextDecoder.Decode("", 63577), Math.Round(s.ar(vbIndex).StageCapacities(a), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
+                            s.ar(vbIndex).MyXML(a).Add_TwoParameterMultiply("Design KF", "Plate " & vbIndex + BinaryResources.GetInt(0) & TextDecoder.Decode("", 60319), Math.Round(origTens, CountryLookup.Project3D.GeneralInfo.RoundingDigits), "", TextDecoder.Decode("", 60366), TextDecoder.Decode("", 60047), Math.Round(s.ar(vbIndex).StageLengths(a), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
+                            qComp *= distComp
+                            qTens = qTensAlt * distTens
+                        End If
+
+                        s.ar(vbIndex).StageTorques(a) = c.Helices(vbInital).ShaftResistance
+                        s.ar(vbIndex).MyXML(a).Add_SimpleEqual(TextDecoder.Decode("", 61048), TextDecoder.Decode("", 58036) & vbIndex + BinaryResources.GetInt(0), Math.Round(s.ar(vbIndex).StageTorques(a), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 62201))
+                        Dim corrFactor As Double = AdjustPlateSTR_ForCorrosionLoss(a, s, c.Helices(vbInital))
+                        If corrFactor <> BinaryResources.GetDouble(9) Then
+                            s.ar(vbIndex).MyXML(a).Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 62453), Math.Round(corrFactor, BinaryResources.GetInt(2)), TextDecoder.Decode("", 58962))
+                            s.ar(vbIndex).StageTorques(a) *= corrFactor
+                            s.ar(vbIndex).MyXML(a).Add_TwoParameterMultiply(TextDecoder.Decode("", 61048), TextDecoder.Decode("", 58036) & vbIndex + BinaryResources.GetInt(0), GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 62453), TextDecoder.Decode("", 61048), TextDecoder.Decode("", 58036) & vbIndex + BinaryResources.GetInt(0), Math.Round(s.ar(vbIndex).StageTorques(a), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b & TextDecoder.Decode("", 62201))
+                        End If
+                        qComp = Math.Min(qComp, c.Helices(vbInital).ShaftResistance)
+                        s.ar(vbIndex).MyXML(a).Add_TwoParameterMinComma(TextDecoder.Decode("", 60615), TextDecoder.Decode("", 59330), TextDecoder.Decode("", 61048), TextDecoder.Decode("", 58036) & vbIndex + BinaryResources.GetInt(0), "Design KF", "Qcfs" & vbIndex + BinaryResources.GetInt(0) & TextDecoder.Decode("", 59872), Math.Round(qComp, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
+
+                        If r.UpliftConeMethod >= BinaryResources.GetInt(1) AndAlso vbInital = c.Nhelix - BinaryResources.GetInt(0) Then
+                            s.ar(vbIndex).MyXML(a).Add_SimpleText("Axial Capacity using the Uplift Equation")
+
+                            Dim SMSRSMSRExt As Double
+                            SMSRSMSRExt = ConeWedgeWeightResistance(s.ar(vbIndex), q, k, a, i, j, r, t)
+
+                            If r.UpliftDiameterMethod > BinaryResources.GetInt(1) Then
+                                s.ar(vbIndex).MyXML(a).Add_SimpleText("Soil plug diameter is set equals to " & r.UpliftDiameterLimit & " times the axial maximum bearing.")
+                            End If
+
+                            s.ar(vbIndex).MyXML(a).Add_SimpleEqual("Design KF", "Qtf", Math.Round(SMSRSMSRExt, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b & "kips")
+                            If SMSRSMSRExt < qTens Then s.ar(vbIndex).StageLengths(a) = SMSRSMSRExt
+                            qTens = Math.Min(qTens, SMSRSMSRExt)
+
+                            s.ar(vbIndex).MyXML(a).Add_TwoParameterMinComma("Design KF", "Qcfs" & vbIndex + BinaryResources.GetInt(0) & "rt", "Design KF", "Qcfs" & vbIndex + BinaryResources.GetInt(0) & "rt", "Design KF", "Qtf", Math.Round(qTens, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b & "MIN (Qtf, Qcfs) kips")
+                        End If
+
+                        qTens = Math.Min(qTens, c.Helices(vbInital).ShaftResistance)
+                        s.ar(vbIndex).MyXML(a).Add_TwoParameterMinComma("np", TextDecoder.Decode("", 59330), TextDecoder.Decode("", 61048), TextDecoder.Decode("", 58036) & vbIndex + BinaryResources.GetInt(0), "Design KF", "Qcfs" & vbIndex + BinaryResources.GetInt(0) & "rt", Math.Round(qTens, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
+
+                        If j.IsActive6 = True Then
+                            dblQPT = BinaryResources.GetDouble(9) / j.Reinforcements(BinaryResources.GetInt(0)).Return_TipResist(pl.SoilType, BinaryResources.GetInt(0))
+                        End If
+                        Dim pinche As Double = qComp / dblQPT
+                        Dim p44 As Double = qTens / dblQPT
+                        s.ar(vbIndex).MyXML(a).Add_TwoParameterFractionExtended(TextDecoder.Decode("", 61412), "Plate " & vbIndex + BinaryResources.GetInt(0) & " q", TextDecoder.Decode("", 62754), TextDecoder.Decode("", 59330), "", GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 61376), "", Math.Round(pinche, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b, Math.Round(qComp, CountryLookup.Project3D.GeneralInfo.RoundingDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(dblQPT, BinaryResources.GetInt(2)))
+                        s.ar(vbIndex).MyXML(a).Add_TwoParameterFractionExtended(TextDecoder.Decode("", 61412), "Plate " & vbIndex + BinaryResources.GetInt(0) & " q", TextDecoder.Decode("", 63436), TextDecoder.Decode("", 59330), "", GeometryHelpers.ConfigTextNine, TextDecoder.Decode("", 61376), "", Math.Round(p44, CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b, Math.Round(qTens, CountryLookup.Project3D.GeneralInfo.RoundingDigits), BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), Math.Round(dblQPT, BinaryResources.GetInt(2)))
+                        s.ar(vbIndex).StageLoads(a) = pinche
+                        s.ar(vbIndex).StageAngles(a) = p44
+                        n = n + pinche
+                    Next
+                End If
+            End If
+
+            Return n
+
+        End Function
+
+    End Class
+
+End Module

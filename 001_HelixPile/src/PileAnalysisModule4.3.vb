@@ -1,0 +1,413 @@
+Partial Module PileAnalysisModule4
+
+    Partial Public Class PileAnalyzer
+
+        ' Analyze all stages of a zalreRel
+        Public Function Analyze_FEM3D_DEEPEX(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As CodeTables.PileModel, ByRef UserInput As PileAnalysisModule3.PileAnalysisSettings, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing) As Integer
+            Dim myUserStageS As New List(Of EarthPressure.SoilLayer2)
+            For q = 0 To UserStages.Count - 1
+                myUserStageS.Add(New EarthPressure.SoilLayer2(False))
+                UserStages(q).CopyTo(myUserStageS(q), False, False)
+            Next
+            Dim Nstages As Integer = STR2DFEM.MaxNumberOfStages()
+
+            Me.IsCalculated = False
+            Dim AllLoads As New Loads.LoadGroup
+            Dim EachLoad As New Loads.BasicLoad
+            EachLoad.ResetStages(Nstages)
+            EachLoad.Type = 1
+            For q = 0 To Nstages
+                EachLoad.VAL(q).IsActive = Results.IsActive(q)
+                EachLoad.VAL(q).FX = Results.StressPoints(q).PYpileRES(0).Shear
+                EachLoad.VAL(q).FY = Results.StressPoints(q).PYpileRES(0).ShearY
+                EachLoad.VAL(q).FZ = Results.StressPoints(q).PYpileRES(0).AxialForce
+                EachLoad.VAL(q).Mxx = Results.StressPoints(q).PYpileRES(0).Moment
+                EachLoad.VAL(q).Myy = Results.StressPoints(q).PYpileRES(0).MomentY
+            Next
+            Dim Ls As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+            Ls.Add(UserInput)
+            Dim Ftbl As New SummaryTableBuilder.LoadCalculator
+            Results.CriticalStructural = BinaryResources.GetDouble(8)
+            AllLoads.MyLoads = New List(Of Loads.BasicLoad)
+            AllLoads.MyLoads.Add(New Loads.BasicLoad)
+            EachLoad.CopyTo(AllLoads.MyLoads(0))
+            AllLoads.CalculateAllLoadsAllStages(MyStages, Nstages)
+
+            Dim n1 As Double()
+            Dim T12 As Double()
+            If PerformFREEheadAnalysis Or Me.IsGrouted Or Me.AllowableLoads Then
+                If Not Me.Deflections Is Nothing Then
+                    GeometryHelpers.Array_Copy(Me.Moments, n1)
+                    GeometryHelpers.Array_Copy(Me.Deflections, T12)
+                Else
+                    CalculateNHsectionMNenvelopes(MyStages, n1, T12, STR2DFEM, False)
+                End If
+            End If
+
+            Results.SLsurface = Nothing
+            Results.SMTsurface = Nothing
+            Results.SMCsurface = Nothing
+            Results.MTsurface = Nothing
+            Results.MCsurface = Nothing
+            If CurMultiSupport.IsHelical() Then
+                CalculateStructuralCapAllStages(CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results, AllLoads, Ls)
+            End If
+
+            CalculateRatiosAndPassLoads(AllLoads, Results.MyXML, MyStages, False, CurMultiSupport, Results, Ls, Ftbl)
+            Results.DetermineCriticalLoadsAndStages()
+
+            Me.IsCalculated = True
+            Results.IsFreeHeadAnalysis = False
+            For ia = 0 To Results.IsActive.GetUpperBound(0)
+                Results.Redim_LateralStageResults(Results.LateralResults(ia), UserInput)
+                If Results.IsActive(ia) Then
+                    CalculateStructuralCapacityWithCodesStressPoints(ia, CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results.StressPoints(ia), UserInput, Results, AllLoads, False, False, STR2DFEM)
+                End If
+            Next
+
+            If LateralAnalysisEnabled Then
+                For i4 = 0 To Nstages
+                    Results.DetermineCriticalStructuralCheck(i4)
+                Next
+                CalculateRatiosAndPassLoads(AllLoads, Results.MyXML, MyStages, True, CurMultiSupport, Results, Ls, Ftbl)
+                SetStressRatios_PYresponseList(MyStages, Results, AllLoads)
+            End If
+            Results.DetermineCriticalLoadsAndStages()
+            Results.SetMaxMinValuesFromAllStages()
+        End Function
+
+
+        Public Function AnalyzeOneStageDeepEX(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef IDstage As Integer, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As CodeTables.PileModel, ByRef UserInput As PileAnalysisModule3.PileAnalysisSettings, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal ix As Integer = 0) As Integer
+
+            Dim myUserStageS As New List(Of EarthPressure.SoilLayer2)
+            For q = 0 To UserStages.Count - 1
+                myUserStageS.Add(New EarthPressure.SoilLayer2(False))
+                UserStages(q).CopyTo(myUserStageS(q), False, False)
+            Next
+            Dim Ls As Integer = MyStages.GetNumberOfStages()
+            Me.IsCalculated = False
+            EachLoad.CalculateAllLoadsAllStages(MyStages, -1)
+            Dim Cvkd As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+            Cvkd.Add(UserInput)
+            Dim IsFREEHEAD As Boolean = True
+            Dim T32 As Double()
+            Dim n1 As Double()
+            If PerformFREEheadAnalysis Then CalculateNHsectionMNenvelopes(MyStages, T32, n1, STR2DFEM, False)
+
+            If Not UserInput.PerformDepthAnalysis Then
+                CalculateSupportCapacities(MyStages, CurMultiSupport, myUserStageS, Results.MyXML, Results, SoilColumn, Ls, UserInput, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, IsFREEHEAD, True)
+            Else
+                CalculateSupportCapacitiesDepthAnalysis(MyStages, CurMultiSupport, myUserStageS, Results.MyXML, Results, SoilColumn, Ls, Cvkd, EachLoad, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl, IsFREEHEAD)
+            End If
+            If CurMultiSupport.IsHelical() Then
+                CalculateStructuralCapAllStages(CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results, EachLoad, Cvkd)
+            End If
+
+            CalculateRatiosAndPassLoads(EachLoad, Results.MyXML, MyStages, False, CurMultiSupport, Results, Cvkd, Ftbl)
+            Results.DetermineCriticalLoadsAndStages()
+            Me.IsCalculated = True
+
+            If Not Me.IsGrouted Then
+                PerformSettlementAnalysis(myUserStageS, CurMultiSupport, MyStages, Cvkd, Results, IsFREEHEAD, STR2DFEM)
+                SettlementAnalysis_PassCriticalValuesToDS(Results, Cvkd)
+                SetStressRatios_PYresponseList(MyStages, Results, EachLoad)
+
+            End If
+
+            Results.IsFreeHeadAnalysis = False
+            If CurMultiSupport.IsHelical() Then
+                If Not (UserInput.TorqueFactorProfile < 0) And UserInput.ApplyPileWeightCorrection Then
+                    CalculateInstallationTorqueDepthAnalysis(MyStages, myUserStageS, CurMultiSupport, UserInput, Results, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Nothing)
+                End If
+            End If
+
+            Dim i4 As Integer = IDstage
+            If Me.IsGrouted Then
+                Results.Redim_LateralStageResults(Results.LateralResults(i4), UserInput)
+                If Results.IsActive(i4) Then
+                    FemtoPileresults(i4, Results.StressPoints(i4))
+
+                    Dim SaveOrigInput As New PileAnalysisModule3.PileAnalysisSettings(MyStages.ProjectInfo)
+                    UserInput.CopyTo(UserInput, MyStages.ProjectInfo)
+
+                    SaveOrigInput.UseMobAxialForSTRcheckAxial = True
+
+                    CalculateStructuralCapacityWithCodesStressPoints(i4, CurMultiSupport, MyStages, STR2DFEM.ExtraSettings, Results.StressPoints(i4), UserInput, Results, EachLoad, False, False, STR2DFEM)
+                End If
+            Else
+                Results.Redim_LateralStageResults(Results.LateralResults(i4), UserInput)
+                If Results.IsActive(i4) Then
+                    Dim SoilC1 As New SoilCodeDefaults.SoilCodeSet
+                    SoilCodeDefaults.Reset_SoilCode(SoilC1)
+                    MyStages.Return_TempUserCode(i4, MyStages.Return_UserCodeIndex(), SoilC1)
+                    If LateralAnalysisEnabled Then
+                        Dim LatCalcs1 As Integer
+                        LatCalcs1 = UserInput.Multipliers.AnalysisType
+                        AdjustPYfactorsForLatAnalysis(mm, UserInput, i4, CurMultiSupport.GetLength())
+                        If UserInput.Multipliers.AnalysisType = 1 OrElse UserInput.Multipliers.AnalysisType = BinaryResources.GetInt(15) Then
+                            AnalyzeOneStageDeepEX = PerformLateralAnalysisOneStageBasic(i4, UserInput.Multipliers.AnalysisType, MyStages, SoilC1.Cases(0).F_RES, 0, False, STR2DFEM, True)
+                        End If
+                        AnalyzeOneStageDeepEX = PerformLateralAnalysisOneStageBasic(i4, 0, MyStages, SoilC1.Cases(0).F_RES, 0, True, STR2DFEM, True)
+                        UserInput.Multipliers.AnalysisType = LatCalcs1
+                    End If
+                End If
+            End If
+
+            If LateralAnalysisEnabled Then
+                Results.DetermineCriticalStructuralCheck(i4)
+                CalculateRatiosAndPassLoads(EachLoad, Results.MyXML, MyStages, True, CurMultiSupport, Results, Cvkd, Ftbl)
+
+                SetStressRatios_PYresponseList(MyStages, Results, EachLoad)
+            End If
+
+            Results.DetermineCriticalLoadsAndStages()
+            Results.SetMaxMinValuesFromAllStages()
+        End Function
+
+
+        Public Sub InitializeResultsetc(ByRef AnchorElement As CodeTables.PileModel, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilStagecollection As SummaryTableBuilder.DesignSection)
+            Dim JJr20 As Integer = -1
+
+            Dim NoOfStages As Integer
+            NoOfStages = SoilStagecollection.GetNumberOfStages()
+
+
+            If AnchorElement.IsHelical() Then
+                JJr20 = CountryLookup.HelicalAnchors(AnchorElement.Index).Helices.GetUpperBound(0)
+                If CountryLookup.HelicalAnchors(AnchorElement.Index).HasExternalPipe Then
+                    JJr20 += 1
+                End If
+            End If
+
+            Results.Redim_ResultsNstages(NoOfStages, False, JJr20)
+            Results.GraphicsData.Clear()
+
+            For ia = 0 To NoOfStages
+                Results.IsActive(ia) = AnchorElement.IsActive(ia)
+                If SoilStagecollection.ModelType = 1 Then
+                    Results.GraphicsData.Add(New DeformationPlotHelpers.PileGraphicsData)
+                End If
+            Next
+
+        End Sub
+
+        Public Sub ExamineNonHelicalMaterialIndexes()
+            For Each P22 As Object In CountryLookup.NonHelicalSections()
+                Try
+                    P22.Area()
+                Catch ex As Exception
+                End Try
+            Next
+        End Sub
+
+        Public Sub FEMprerequisitesSingle(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef IDstage As Integer, ByRef CurMultiSupport As CodeTables.PileModel, ByRef StageDividers As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal mmx As List(Of Double) = Nothing, Optional ByVal mmy As List(Of Double) = Nothing, Optional ByVal pic As List(Of Double) = Nothing, Optional ByVal pic2 As List(Of Double) = Nothing)
+            Dim myUserStageS As New List(Of EarthPressure.SoilLayer2)
+            Dim PerformFREEheadAnalysis As Boolean = True
+            For q = 0 To UserStages.Count - 1
+                myUserStageS.Add(New EarthPressure.SoilLayer2(False))
+                UserStages(q).CopyTo(myUserStageS(q), False, False)
+            Next
+            Dim Nstages As Integer = MyStages.GetNumberOfStages()
+            Me.IsCalculated = False
+            EachLoad.CalculateAllLoadsAllStages(MyStages, -1)
+
+            Dim T20 As Integer = -1
+
+            If CurMultiSupport.IsHelical() Then
+                T20 = CountryLookup.HelicalAnchors(CurMultiSupport.Index).Helices.GetUpperBound(0)
+                If CountryLookup.HelicalAnchors(CurMultiSupport.Index).HasExternalPipe Then
+                    T20 += 1
+                End If
+            End If
+            Results.Redim_ResultsNstages(Nstages, False, T20)
+
+            Results.GraphicsData.Clear()
+
+            For ia = 0 To Nstages
+                Results.IsActive(ia) = CurMultiSupport.IsActive(ia)
+                If MyStages.ModelType = 1 Then
+                    Results.GraphicsData.Add(New DeformationPlotHelpers.PileGraphicsData)
+                End If
+            Next
+
+
+            If Not StageDividers(0).PerformDepthAnalysis Then
+                FileUtilities.DefaultLog.WriteMSG("Analysing Anchor support through static capacity equations or static pullout analysis")
+                CalculateSupportCapacities(MyStages, CurMultiSupport, myUserStageS, Results.MyXML, Results, SoilColumn, Nstages, StageDividers, IncludeAnchorStiffnessInLateralAnalysis, pic, pic2, STR2DFEM, PerformFREEheadAnalysis, True)
+            Else
+                FileUtilities.DefaultLog.WriteMSG("Analysing Anchor support through depth analysis of equilibrium equations")
+                CalculateSupportCapacitiesDepthAnalysis(MyStages, CurMultiSupport, myUserStageS, Results.MyXML, Results, SoilColumn, Nstages, StageDividers, EachLoad, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl, PerformFREEheadAnalysis)
+            End If
+
+
+            If CurMultiSupport.IsHelical() Then
+                FileUtilities.DefaultLog.WriteMSG("Combination of Pile Forces and Pile Stiffness")
+                CalculateStructuralCapAllStages(CurMultiSupport, MyStages, CountryLookup.HelicalAnchors(), Results, EachLoad, StageDividers)
+            End If
+            FileUtilities.DefaultLog.WriteMSG("External forces Calculations")
+            CalculateRatiosAndPassLoads(EachLoad, Results.MyXML, MyStages, False, CurMultiSupport, Results, StageDividers, Ftbl)
+            FileUtilities.DefaultLog.WriteMSG("Determine Critical Load Stages")
+            Results.DetermineCriticalLoadsAndStages()
+            Me.IsCalculated = True
+            For ia = 0 To Nstages
+                MyStages.Stages(ia).IsCalculated = True
+            Next
+
+            FileUtilities.DefaultLog.WriteMSG("Settlement Analysis")
+            PerformSettlementAnalysis(myUserStageS, CurMultiSupport, MyStages, StageDividers, Results, PerformFREEheadAnalysis, STR2DFEM)
+            SettlementAnalysis_PassCriticalValuesToDS(Results, StageDividers)
+            SetStressRatios_PYresponseList(MyStages, Results, EachLoad)
+            Results.IsFreeHeadAnalysis = False
+            If CurMultiSupport.IsHelical() Then
+                If Not (StageDividers(0).TorqueFactorProfile < 0) And StageDividers(0).ApplyPileWeightCorrection Then
+                    FileUtilities.DefaultLog.WriteMSG("Net Installation Torque Analysis")
+                    CalculateInstallationTorqueDepthAnalysis(MyStages, myUserStageS, CurMultiSupport, StageDividers(0), Results, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl)
+                End If
+            End If
+
+            For ia = 0 To Results.IsActive.GetUpperBound(0)
+                Dim FaultCheck As New SoilCodeDefaults.SoilCodeSet
+                SoilCodeDefaults.Reset_SoilCode(FaultCheck)
+                MyStages.Return_TempUserCode(ia, MyStages.Return_UserCodeIndex(), FaultCheck)
+                Results.Redim_LateralStageResults(Results.LateralResults(ia), StageDividers(ia))
+                Results.Redim_LateralStageResults(Results.LateralResults2(ia), StageDividers(ia))
+                If Results.IsActive(ia) Then
+                    If StageDividers(ia).Multipliers.MultipliersLoaded Then Continue For
+                    Dim DWN As Integer = -1
+                    If StageDividers(ia).DownDragSettings.ANALYSIS_TYPE > 0 Then
+
+                        Dim asa13 As New SummaryTableBuilder.LoadCalculator
+                        DownDragModule.DownDragLoadCalculator.PassDownDragFromShaftResistance(Results.StressPoints(ia))
+                        Call DownDragModule.DownDragLoadCalculator.GenerateDownDragLoads(StageDividers(ia).DownDragSettings, Results.StressPoints(ia), True, DWN, Results, ia, Me, MyStages, CurMultiSupport, StageDividers(ia), EachLoad, Ftbl, FaultCheck, STR2DFEM)
+
+                    End If
+
+                End If
+            Next
+        End Sub
+
+        Public Sub FEMpostanalysisDesignSingle(ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef UserStages As List(Of EarthPressure.SoilLayer2), ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef IDstage As Integer, ByRef CurMultiSupport As CodeTables.PileModel, ByRef StageDividers As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef EachLoad As Loads.LoadGroup, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal IncludeAnchorStiffnessInLateralAnalysis As Boolean, Optional ByVal mm As List(Of Double) = Nothing, Optional ByVal mmx As List(Of Double) = Nothing, Optional ByVal mmy As List(Of Double) = Nothing, Optional ByVal pic As List(Of Double) = Nothing, Optional ByVal pic2 As List(Of Double) = Nothing)
+
+            Dim Nstages As Integer = MyStages.GetNumberOfStages()
+
+            Results.SetCombinedStressPointResults()
+
+            For IA = 0 To Nstages
+
+                CalculateStructuralCapacityWithCodesStressPoints(IA, CurMultiSupport, MyStages, CountryLookup.HelicalAnchors(), Results.StressPoints(IA), StageDividers(IA), Results, EachLoad, True, True, STR2DFEM)
+            Next
+
+            If LateralAnalysisEnabled Then
+                For IA = 0 To Nstages
+                    Results.DetermineCriticalStructuralCheck(IA)
+                Next
+                CalculateRatiosAndPassLoads(EachLoad, Results.MyXML, MyStages, True, CurMultiSupport, Results, StageDividers, Ftbl)
+                SetStressRatios_PYresponseList(MyStages, Results, EachLoad)
+            End If
+            Results.DetermineCriticalLoadsAndStages()
+
+        End Sub
+
+        ' Global used Subs to Adjust the py spring reaction factors and multipliers
+        Private Sub AdjustPYfactorsForLatAnalysis(ByRef PYfactors As List(Of Double), ByRef UserInput As PileAnalysisModule3.PileAnalysisSettings, ByRef IDstage As Integer, ByVal PYlength As Double)
+            UserInput.Multipliers.UsePYmultipliers = False
+            If PYfactors IsNot Nothing Then
+                If PYfactors.Count Then
+                    Dim UpperB As Integer = PYfactors.Count - 1
+                    If IDstage <= UpperB Then UpperB = IDstage
+                    If PYfactors.Item(UpperB) <> BinaryResources.GetDouble(9) Then
+                        UserInput.Multipliers.UsePYmultipliers = True
+                        UserInput.SetPYMult(PYfactors.Item(UpperB), BinaryResources.GetDouble(9), PYlength)
+                    End If
+                End If
+            End If
+        End Sub
+
+        ' Global used Subs to Adjust the py spring reaction factors and multipliers
+        Private Sub AdjustPYfactorsForLatAnalysisXY(ByRef PYfactors As List(Of Double), ByRef UserInput As PileAnalysisModule3.DepthMultiplierTable, ByRef IDstage As Integer, ByVal PYlength As Double)
+            UserInput.UsePYmultipliers = False
+            If PYfactors IsNot Nothing Then
+                If PYfactors.Count Then
+                    Dim UpperB As Integer = PYfactors.Count - 1
+                    If IDstage <= UpperB Then UpperB = IDstage
+                    If PYfactors.Item(UpperB) <> BinaryResources.GetDouble(9) Then
+                        UserInput.UsePYmultipliers = True
+                        UserInput.SetPYMult(PYfactors.Item(UpperB), BinaryResources.GetDouble(9), PYlength)
+                    End If
+                End If
+            End If
+        End Sub
+
+        Public Sub FemtoPileresults(ByVal IDstage As Integer, ByRef Resul As PileResultCopier.StressPoint)
+            Dim HG As Integer = Resul.PYpileRES.GetUpperBound(0)
+            For d = 0 To HG
+                Me.SupportElements(IDstage).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).AxialForce, Resul.XCoord(d), Resul.ZCoord(d))
+                Me.SupportElements(IDstage).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).Moment, Resul.XCoord(d), Resul.ZCoord(d))
+                Me.SupportElements(IDstage).getQ(Resul.PYpileRES(d).VTOP_XX, Resul.PYpileRES(d).Shear, Resul.XCoord(d), Resul.ZCoord(d))
+
+                Me.SupportElements(IDstage).getDx(Resul.PYpileRES(d).DX, Resul.XCoord(d), Resul.ZCoord(d))
+                Me.SupportElements(IDstage).getHreaction(Resul.PYpileRES(d).SoilReaction, Resul.XCoord(d), Resul.ZCoord(d))
+            Next
+        End Sub
+
+        Public Shared Sub FemResultsToPileResults(ByRef DimI As Integer, ByRef Resul As PileResultCopier.StressPoint, ByRef MultiANsupportElements() As HelixPile.supportElement_FEMresults)
+            Dim HG As Integer = Resul.PYpileRES.GetUpperBound(0)
+            For d = 0 To HG
+                MultiANsupportElements(DimI).getN(Resul.PYpileRES(d).Paxial, Resul.PYpileRES(d).AxialForce, Resul.XCoord(d), Resul.ZCoord(d))
+                MultiANsupportElements(DimI).getM(Resul.PYpileRES(d).MTOP_XX, Resul.PYpileRES(d).Moment, Resul.XCoord(d), Resul.ZCoord(d))
+                MultiANsupportElements(DimI).getQ(Resul.PYpileRES(d).VTOP_XX, Resul.PYpileRES(d).Shear, Resul.XCoord(d), Resul.ZCoord(d))
+                MultiANsupportElements(DimI).getDx(Resul.PYpileRES(d).DX, Resul.XCoord(d), Resul.ZCoord(d))
+                MultiANsupportElements(DimI).getHreaction(Resul.PYpileRES(d).SoilReaction, Resul.XCoord(d), Resul.ZCoord(d))
+
+            Next
+        End Sub
+
+
+        Public Sub CalculateSupportCapacities(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As CodeTables.PileModel, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByVal LateralLoadsX As List(Of Double), ByVal LateralLoadsY As List(Of Double), ByRef STR2DFEM As CountryLookup.ProjectModel, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal InitialValue As Boolean = True)
+
+            Results.SLsurface = Nothing
+            Results.SMTsurface = Nothing
+            Results.SMCsurface = Nothing
+            Results.MTsurface = Nothing
+            Results.MCsurface = Nothing
+
+
+            CalculateCapacitiesBase(STR2DFEM, MyStages, CountryLookup.HelicalAnchors(), SoilColumn, myUserStageS, WA, CurMultiSupport, Results, Nstages, UserInput, IncludeAnchorStiffnessInLateralAnalysis, PerformFREEheadAnalysis, LateralLoadsX, LateralLoadsY, InitialValue)
+
+        End Sub
+
+        Public Sub CalculateSupportCapacities(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As CodeTables.PileModel, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As PileAnalysisModule3.PileAnalysisSettings, ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByRef STR2DFEM As CountryLookup.ProjectModel, ByVal PerformFREEheadAnalysis As Boolean, Optional ByVal InitialValue As Boolean = True)
+
+            Results.SLsurface = Nothing
+            Results.SMTsurface = Nothing
+            Results.SMCsurface = Nothing
+            Results.MTsurface = Nothing
+            Results.MCsurface = Nothing
+
+
+            CalculateCapacitiesBase(STR2DFEM, MyStages, STR2DFEM.ExtraSettings, SoilColumn, myUserStageS, WA, CurMultiSupport, Results, Nstages, New List(Of PileAnalysisModule3.PileAnalysisSettings) From {UserInput}, IncludeAnchorStiffnessInLateralAnalysis, PerformFREEheadAnalysis, Nothing, Nothing, InitialValue)
+
+        End Sub
+
+        Public Sub CalculateSupportCapacitiesDepthAnalysis(ByRef MyStages As SummaryTableBuilder.DesignSection, ByRef CurMultiSupport As CodeTables.PileModel, ByRef myUserStageS As List(Of EarthPressure.SoilLayer2), ByRef WA() As FormulaFormatting.FractionBuilder, ByRef Results As PileResultCopier.PileAnalysis, ByRef SoilColumn As BoringHelpers.Boring, ByRef Nstages As Integer, ByRef UserInput As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef Eachload As Loads.LoadGroup, ByRef IncludeAnchorStiffnessInLateralAnalysis As Boolean, ByRef STR2DFEM As CountryLookup.ProjectModel, ByRef Ftbl As SummaryTableBuilder.LoadCalculator, ByVal PerformFREEheadAnalysis As Boolean)
+
+            Results.SLsurface = Nothing
+            Results.SMTsurface = Nothing
+            Results.SMCsurface = Nothing
+            Results.MTsurface = Nothing
+            Results.MCsurface = Nothing
+            Select Case CurMultiSupport.GeneralType
+                Case 1
+                    CalculateSupportCapacityDepthAnalysis(myUserStageS, CurMultiSupport, UserInput(0).MaxDepth, UserInput(0).DeltaDepth, Results, UserInput, MyStages, Eachload, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl, PerformFREEheadAnalysis)
+                Case 0
+                    CalculateSupportCapacityDepthAnalysisNH(myUserStageS, CurMultiSupport, UserInput(0).MaxDepth, UserInput(0).DeltaDepth, Results, UserInput, MyStages, Eachload, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl)
+                Case 2
+                    CalculateSupportCapacityDepthAnalysisNH(myUserStageS, CurMultiSupport, UserInput(0).MaxDepth, UserInput(0).DeltaDepth, Results, UserInput, MyStages, Eachload, IncludeAnchorStiffnessInLateralAnalysis, STR2DFEM, Ftbl)
+
+            End Select
+
+
+        End Sub
+    End Class
+
+End Module

@@ -1,0 +1,284 @@
+Partial Module PileAnalysisModule4
+
+    Partial Public Class PileAnalyzer
+
+        ''' <summary>
+        ''' For each active section with settlement analysis enabled, this picks the analysis mode
+        ''' from the section's Fx and deflection and then runs the routine for the pile's
+        ''' GeneralType. A GeneralType with no matching case is skipped.
+        ''' </summary>
+        Public Sub PerformSettlementAnalysis(ByRef A As List(Of EarthPressure.SoilLayer2), ByRef L As CodeTables.PileModel, ByRef AL As SummaryTableBuilder.DesignSection,
+                                ByRef Mypiles As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef bh As PileResultCopier.PileAnalysis, ByVal Tension As Boolean, ByRef AF As CountryLookup.ProjectModel)
+
+            Dim ui = New SoilCodeDefaults.SoilCodeSet : SoilCodeDefaults.Reset_SoilCode(ui)
+            Dim Cylinder_Detailed_Mode As Boolean
+            Dim cki As Integer = AL.Return_UserCodeIndex
+            For c As Integer = BinaryResources.GetInt(1) To bh.IsActive.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                If bh.IsActive(c) Then
+                    'Section used in Design Criteria
+                    AL.Return_TempUserCode(c, cki, ui)
+                    ' The index is clamped to the settings list, so sections past its end reuse
+                    ' the settings at the clamp.
+                    Dim MI As Integer = Math.Min(c, Mypiles.Count - BinaryResources.GetInt(0))
+                    If Mypiles(MI).PerformSettlementAnalysis Then
+                        ' An Fx at or above the threshold selects detailed mode. Exactly at the
+                        ' threshold, a deflection below it switches back.
+                        If bh.Fx(c) >= BinaryResources.GetDouble(8) Then
+                            Cylinder_Detailed_Mode = BinaryResources.GetInt(1) <> 0
+                            If bh.Fx(c) = BinaryResources.GetDouble(8) Then
+                                If bh.Deflection(c) < BinaryResources.GetDouble(8) Then
+                                    Cylinder_Detailed_Mode = BinaryResources.GetInt(0) <> 0
+                                End If
+                            End If
+                        Else
+                            Cylinder_Detailed_Mode = BinaryResources.GetInt(0) <> 0
+                        End If
+                        Select Case L.GeneralType
+                            Case 1 'Helical pile
+                                ' Exceptions from the helical path reach the caller. The NH and
+                                ' stone column calls below discard theirs.
+                                PerformSettlementAnalysisHelical(c, AL, ui, AF.Borings(AL.BoringIndex), A, AF.ExtraSettings(L.Index), Cylinder_Detailed_Mode, bh, Mypiles(MI), L, Tension, AF)
+                            Case 0 'NH pile
+                                Try
+                                    PerformSettlementAnalysisNH(c, AL, ui, AF.Borings(AL.BoringIndex), A, Cylinder_Detailed_Mode, bh, Mypiles(MI), L, AF)
+                                Catch ex As Exception
+                                End Try
+                            Case 2 'Stone Column
+                                Try
+                                    PerformSettlementAnalysisStoneColumn(c, AL, ui, AF.Borings(AL.BoringIndex), A, Cylinder_Detailed_Mode, bh, Mypiles(MI), L, AF)
+                                Catch ex As Exception
+                                End Try
+
+                        End Select
+                    End If
+                End If
+            Next
+        End Sub
+        ''' <summary>
+        ''' Finds the governing entry: the smallest Pult over every active section and settlement
+        ''' criterion. Its c, Pall and d are copied with it so the four values always come from one
+        ''' entry. If nothing qualifies, ck, cl, cm and cn keep the reset values.
+        ''' </summary>
+        Public Sub SettlementAnalysis_PassCriticalValuesToDS(ByRef bh As PileResultCopier.PileAnalysis, ByRef Mypiles As List(Of PileAnalysisModule3.PileAnalysisSettings))
+            bh.ck = BinaryResources.GetDouble(3) : bh.cm = BinaryResources.GetDouble(3) : bh.cn = BinaryResources.GetDouble(8) : bh.cl = BinaryResources.GetDouble(8)
+            If bh.bs IsNot Nothing Then
+                Dim FirstRun As Boolean
+                For c As Integer = BinaryResources.GetInt(1) To bh.IsActive.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                    If Mypiles(c).PerformSettlementAnalysis = True Then
+                        If bh.bs(c).b IsNot Nothing Then
+                            For A As Integer = BinaryResources.GetInt(1) To bh.bs(c).b.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                                ' Both the section flag in b and the global criterion flag must be
+                                ' set.
+                                If bh.bs(c).b(A) And CodeTables.PileSettlementCriteria(A).IsActive = True Then
+                                    If FirstRun = False Then
+                                        bh.ck = bh.bs(c).Pult(A) : bh.cl = bh.bs(c).c(A) : bh.cm = bh.bs(c).Pall(A) : bh.cn = bh.bs(c).d(A)
+                                        FirstRun = CBool(BinaryResources.GetInt(0))
+                                    Else
+                                        ' With strict less-than, a tie keeps the entry found
+                                        ' first.
+                                        If bh.bs(c).Pult(A) < bh.ck Then
+                                            bh.ck = bh.bs(c).Pult(A) : bh.cl = bh.bs(c).c(A) : bh.cm = bh.bs(c).Pall(A) : bh.cn = bh.bs(c).d(A)
+                                        End If
+                                    End If
+                                End If
+                            Next
+                        End If
+                    End If
+                Next
+
+            End If
+        End Sub
+        ''' <summary>
+        ''' MyL becomes the smaller of the two lengths compared (bg and bc, or be and ba). Which one
+        ''' is smaller also picks the analysis path.
+        ''' </summary>
+        Public Sub PerformSettlementAnalysisHelical(ByRef i As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByRef Au As CodeTables.HelicalAnchor, ByVal Cylinder_Detailed_Mode As Boolean,
+                                           ByRef bh As PileResultCopier.PileAnalysis, ByRef AD As PileAnalysisModule3.PileAnalysisSettings, ByRef L As CodeTables.PileModel, ByVal Tens As Boolean, ByRef AF As CountryLookup.ProjectModel)
+            Dim MyL As Double
+            If Cylinder_Detailed_Mode Then
+                If bh.bg(i) <= bh.bc(i) Then
+                    MyL = bh.bg(i)
+                    PerformSettlementAnalysis_CylinderDetailedModeTension(i, AL, ui, Bor, NL, Au, L, AD, bh, Tens)
+                Else
+                    MyL = bh.bc(i)
+                    PerformSettlementAnalysis_PlateMode(i, AL, ui, Bor, NL, Au, Cylinder_Detailed_Mode, L, AD, bh, Tens)
+                End If
+            Else 'Plate Mode
+                If bh.be(i) <= bh.ba(i) Then
+                    MyL = bh.be(i)
+                    PerformSettlementAnalysis_CylinderDetailedMode(i, AL, ui, Bor, NL, Au, L, bh, AD, Tens)
+                Else
+                    MyL = bh.ba(i)
+                    PerformSettlementAnalysis_PlateMode(i, AL, ui, Bor, NL, Au, Cylinder_Detailed_Mode, L, AD, bh, Tens)
+                End If
+            End If
+            ' In the tension branch, trimming uses the negated settlement limit.
+            If Cylinder_Detailed_Mode = False Then
+                SettlementPYtrim(bh.br(i), AL.ProjectInfo, AD.Settlement_Ymax)
+            Else
+                SettlementPYtrimTension(bh.br(i), AL.ProjectInfo, -AD.Settlement_Ymax)
+            End If
+            ' The acceptance tests run after the trim, so they see the trimmed curve in bh.br.
+            If L.IsHelical Then
+                PerformAcceptanceTests(i, MyL, Au, AL.ProjectInfo, CodeTables.PileSettlementCriteria, AD, AL, bh, L, Cylinder_Detailed_Mode)
+            Else
+                PerformAcceptanceTestsNH(i, AF, MyL, AL.ProjectInfo, CodeTables.PileSettlementCriteria, AD, AL, L, bh, BinaryResources.GetInt(1) <> 0)
+            End If
+            ' Design loads are set from the curve only when capacity is defined by settlement, and
+            ' only after the tests above.
+            If AD.DefineCapFromSettlement Then
+                SetDesignLoads_PYresponseList(i, CodeTables.PileSettlementCriteria, bh)
+            End If
+        End Sub
+        Public Sub PerformSettlementAnalysisNH(ByRef ii As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByVal Cylinder_Detailed_Mode As Boolean,
+                                           ByRef bh As PileResultCopier.PileAnalysis, ByRef AD As PileAnalysisModule3.PileAnalysisSettings, ByRef L As CodeTables.PileModel, ByRef AF As CountryLookup.ProjectModel)
+            Dim MyL As Double
+            If Cylinder_Detailed_Mode Then
+                MyL = bh.bc(ii)
+                ' Both branches call the same routine. Only the MyL source differs.
+                PerformSettlementAnalysis_PlateModeNH(ii, AL, ui, Bor, NL, Cylinder_Detailed_Mode, L, AD, bh, AF)
+            Else
+                MyL = bh.ba(ii)
+                PerformSettlementAnalysis_PlateModeNH(ii, AL, ui, Bor, NL, Cylinder_Detailed_Mode, L, AD, bh, AF)
+            End If
+            If Cylinder_Detailed_Mode = False Then
+                SettlementPYtrim(bh.br(ii), AL.ProjectInfo, AD.Settlement_Ymax)
+            Else
+                SettlementPYtrimTension(bh.br(ii), AL.ProjectInfo, -AD.Settlement_Ymax)
+            End If
+            ' This reads the last pressure of the trimmed curve, so it must stay after the trim.
+            ' The Pressure array must not be empty.
+            MyL = Math.Min(MyL, BinaryResources.GetDouble(50) * bh.br(ii).Pressure(bh.br(ii).Pressure.GetUpperBound(BinaryResources.GetInt(1))))
+            PerformAcceptanceTestsNH(ii, AF, MyL, AL.ProjectInfo, CodeTables.PileSettlementCriteria, AD, AL, L, bh, Cylinder_Detailed_Mode)
+            If AD.DefineCapFromSettlement Then
+                SetDesignLoads_PYresponseList(ii, CodeTables.PileSettlementCriteria, bh)
+            End If
+        End Sub
+        ''' <summary>
+        ''' Builds p-y curves for the plates and for each shaft segment, then iterates them into one
+        ''' settlement curve in bh.br(i).
+        ''' </summary>
+        Public Sub PerformSettlementAnalysis_CylinderDetailedMode(ByRef i As Integer, ByRef AL As SummaryTableBuilder.DesignSection, ByRef ui As SoilCodeDefaults.SoilCodeSet, ByRef Bor As BoringHelpers.Boring, ByRef NL As List(Of EarthPressure.SoilLayer2), ByRef Au As CodeTables.HelicalAnchor, ByRef L As CodeTables.PileModel,
+                                           ByRef bh As PileResultCopier.PileAnalysis, ByRef AD As PileAnalysisModule3.PileAnalysisSettings, ByVal Tens As Boolean)
+            ' XXt, YXt and ZXt form a reference point offset from the pile coordinates by
+            ' Lfree+Lfix along the axis given by Angle and AnglePlan. Every POS below is a
+            ' straight-line distance from this point.
+            Dim ZXt As Double = L.CoordZ - (L.Lfree + L.Lfix) * Math.Sin(L.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim XXt As Double = L.CoordX - (L.Lfree + L.Lfix) * Math.Cos(L.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(L.AnglePlan))
+            Dim YXt As Double = L.CoordY - (L.Lfree + L.Lfix) * Math.Cos(L.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Sin(GeometryHelpers.ToRadians(L.AnglePlan))
+            Dim NP As Integer = BinaryResources.GetInt(21)
+            Dim LastPlate As Integer = L.HelixPlates.GetUpperBound(BinaryResources.GetInt(1))
+            ' The first plate's curve carries the combined stage capacity and correction factor of
+            ' ar and bh.
+            Dim PlateLoad As Double = bh.ar(BinaryResources.GetInt(1)).StageCapacities(i) + bh.bh.StageCapacities(i)
+            Dim PlateA As Double = bh.bh.CorrectionFactor + bh.ar(BinaryResources.GetInt(1)).CorrectionFactor
+            Dim Rem_dn As Double = AD.Settlement_Shaft_EXP
+            Dim Rem_c As Double = AD.Settlement_Shaft_RM
+            Dim PYMode As Integer = BinaryResources.GetInt(2)
+            Dim PlatePY(LastPlate + BinaryResources.GetInt(0) - 1) As PileResultCopier.PYCurve
+            Dim NetP As Double = bh.ar(BinaryResources.GetInt(1)).ReturnNetPastPressure(i)
+            PassPtoPYresponse(PlatePY(BinaryResources.GetInt(1)), PlateLoad, NP, BinaryResources.GetDouble(478), BinaryResources.GetInt(0) <> 0, NetP, BinaryResources.GetDouble(9))
+            SetPYresponse_Plate(i, PlatePY(BinaryResources.GetInt(1)), bh.ar(BinaryResources.GetInt(1)), PlateLoad, PlateA, BinaryResources.GetDouble(9), AD, PYMode, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, NetP, L)
+            PlatePY(BinaryResources.GetInt(1)).POS = Math.Sqrt((L.HelixPlates(0).X - XXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(0).Z - ZXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(0).Y - YXt) ^ BinaryResources.GetDouble(11))
+            ' The remaining plates get a POS only. Their curves are not built here.
+            If LastPlate > BinaryResources.GetInt(1) Then
+                For n = BinaryResources.GetInt(0) To LastPlate Step BinaryResources.GetInt(0)
+                    PlatePY(n).POS = Math.Sqrt((L.HelixPlates(n).X - XXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(n).Z - ZXt) ^ BinaryResources.GetDouble(11) + (L.HelixPlates(n).Y - YXt) ^ BinaryResources.GetDouble(11))
+                Next
+            End If
+            'Develve Side Shear distribution
+            Dim Dia As Double = Au.PipeDiameter
+            If L.ShaftIsGrouted Then Dia = L.ShaftGroutDiameter
+            Dim Perimeter = BinaryResources.GetDouble(10) * Dia * AL.ProjectInfo.Span
+            ' A grouted shaft whose SectionType is above the threshold uses the user perimeter
+            ' instead of the diameter-based one.
+            If If(L.ShaftIsGrouted, 1, 0) = BinaryResources.GetInt(1) And Au.SectionType > BinaryResources.GetInt(1) Then Perimeter = Au.PerimeterUser * AL.ProjectInfo.Span
+
+            Dim ShaftPY(bh.[as](i).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - 1) As PileResultCopier.PYCurve
+            Dim LI As Integer = -1
+            Dim KAi(bh.[as](i).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) - 1) As Double
+            Dim AXIAL As Double = BinaryResources.GetDouble(8)        'Axial Force
+            Dim CVAXIAL As Double = BinaryResources.GetDouble(8)          'Axial Force
+            Dim ShaftAXIAL, CylAXIAL As Double
+            Dim GroutVer As Boolean
+
+            ' GroutVer is on for a grouted shaft with limited grout length, an external pipe or
+            ' RC, or a non-helical pile with fins. When it is on, each segment's perimeter is
+            ' recomputed from the grout perimeters at both of its ends.
+            If L.ShaftIsGrouted And L.ShaftGroutLimitLength Then GroutVer = CBool(BinaryResources.GetInt(0))
+            If Au.HasExternalPipe Then GroutVer = CBool(BinaryResources.GetInt(0))
+            If Au.HasExternalRC Then GroutVer = CBool(BinaryResources.GetInt(0))
+            If L.GeneralType = 0 Then If L.MyFins IsNot Nothing Then If L.MyFins.Count > BinaryResources.GetInt(1) Then GroutVer = CBool(BinaryResources.GetInt(0))
+            ' The loop walks stress points from last to first while LI counts up. This means
+            ' ShaftPY and KAi run in reverse order to ZCoord.
+            For m = bh.[as](i).ZCoord.GetUpperBound(BinaryResources.GetInt(1)) To BinaryResources.GetInt(0) Step -1
+                LI += BinaryResources.GetInt(0)
+                Dim SL As Double = BinaryResources.GetDouble(8)
+                Dim Sc As Double = BinaryResources.GetDouble(8)        'Local shear at a point 
+
+                ShaftPY(LI).POS = Math.Sqrt((bh.[as](i).XCoord(m - BinaryResources.GetInt(0)) - XXt) ^ BinaryResources.GetDouble(11) + (bh.[as](i).ZCoord(m - BinaryResources.GetInt(0)) - ZXt) ^ BinaryResources.GetDouble(11) + (bh.[as](i).YCoord(m - BinaryResources.GetInt(0)) - YXt) ^ BinaryResources.GetDouble(11))
+
+
+                Dim OUTOFGROUTARE As Boolean = CBool(BinaryResources.GetInt(1))
+                ' A segment farther from the reference point than the last plate takes shaft
+                ' friction. Other segments take cylinder friction between plates and clear
+                ' OUTOFGROUTARE.
+                If ShaftPY(LI).POS > PlatePY(LastPlate).POS Then
+                    SL = BinaryResources.GetDouble(8)
+                    ' Perimeter is not reset per segment, so without GroutVer the value from above
+                    ' is kept.
+                    If GroutVer Then Dim N1 = Return_ShaftGroutPerimeterAtPoint(bh.[as](i), m - BinaryResources.GetInt(0), Au, AL, L) : Dim N2 = Return_ShaftGroutPerimeterAtPoint(bh.[as](i), m, Au, AL, L) : Perimeter = BinaryResources.GetDouble(17) * (N1 + N2)
+                    SL = IntegrateStressPointsShaftFriction(bh.[as](i), m - BinaryResources.GetInt(0), m, Perimeter, Sc)
+                    ShaftAXIAL += SL
+                Else
+                    If GroutVer Then Dim N1 = Return_ShaftGroutPerimeterAtPoint(bh.[as](i), m - BinaryResources.GetInt(0), Au, AL, L) : Dim N2 = Return_ShaftGroutPerimeterAtPoint(bh.[as](i), m, Au, AL, L) : Perimeter = BinaryResources.GetDouble(17) * (N1 + N2)
+                    SL = IntegrateStressPointsCylinderFriction(bh.[as](i), m - BinaryResources.GetInt(0), m, Sc, AL.ProjectInfo) : CylAXIAL += SL
+                    OUTOFGROUTARE = CBool(BinaryResources.GetInt(0))
+                End If
+                AXIAL += SL
+                CVAXIAL += Sc
+                Dim Model As Double
+                PassPtoPYresponse(ShaftPY(LI), SL, NP, BinaryResources.GetDouble(478), BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(8), BinaryResources.GetDouble(9))
+                ' A segment whose load is not above the threshold keeps only the curve set by
+                ' PassPtoPYresponse.
+                If SL > BinaryResources.GetDouble(8) Then
+                    ' Model is derived from the layer's E at the effective vertical stress and its
+                    ' Poisson ratio v.
+                    Model = EarthPressure.SoilModel_ReturnE(bh.[as](i).SoilLayers(m), bh.[as](i).SVeff(m - BinaryResources.GetInt(0)), BinaryResources.GetInt(1) <> 0) / BinaryResources.GetDouble(11) * (BinaryResources.GetDouble(9) + bh.[as](i).SoilLayers(m).v)
+                    'Create PY response for the pile
+                    If OUTOFGROUTARE = 0 Then
+                        If GroutVer Then
+                            Dim Dia1 As Double = Return_ShaftGroutDiameterAtPoint(bh.[as](i), m, Au, AL, L, Tens)
+                            ' The grout diameter is never taken below the value in j at this
+                            ' point.
+                            Dia1 = Math.Max(Dia1, bh.[as](i).j(m))
+                            Dim Perimeter1 = Dia1 / AL.ProjectInfo.Span
+                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Perimeter1, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.[as](i).SoilLayers(m).Model, bh.[as](i).SoilLayers(m).UseStrainSoftening, bh.[as](i).SoilLayers(m), Perimeter1, AD, L)
+                        Else
+                            SetPYresponse_ShaftFriction(ShaftPY(LI), Model, Perimeter, Dia, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.[as](i).SoilLayers(m).Model, bh.[as](i).SoilLayers(m).UseStrainSoftening, bh.[as](i).SoilLayers(m), Dia, AD, L)
+                        End If
+                    Else
+                        Dim myP As Double = bh.[as](i).l(LI)
+                        Dim myP1 As Double = BinaryResources.GetDouble(10) * myP * AL.ProjectInfo.Span
+                        SetPYresponse_ShaftFriction(ShaftPY(LI), Model, myP1, myP, PYMode, SL, Sc, AL.ProjectInfo, L.HelixPlates(BinaryResources.GetInt(1)).D, Rem_dn, Rem_c, bh.[as](i).SoilLayers(m).Model, bh.[as](i).SoilLayers(m).UseStrainSoftening, bh.[as](i).SoilLayers(m), myP, AD, L)
+                    End If
+                End If
+
+                ' KAi entries for segments with Sc not above the threshold stay at zero.
+                If Sc > BinaryResources.GetDouble(8) Then KAi(LI) = Kaxial_Shaft(i, Au, Sc, AD, AL.ProjectInfo, AD.Settlement_IncludeCorrosion, BinaryResources.GetInt(0) <> 0, StressPointDistanceFromPileStart(L, bh.[as](i), m - BinaryResources.GetInt(0)), L, bh)
+            Next
+            'Shaft Axialspring - End Bearing
+            Dim KA As Double = Kaxial_Shaft(i, Au, L.Lfree, AD, AL.ProjectInfo, AD.Settlement_IncludeCorrosion, BinaryResources.GetInt(0) <> 0, L.Lfree - BinaryResources.GetDouble(9), L, bh)
+            ' ReDim Preserve keeps the leading plate curves and drops the rest before iteration.
+            ReDim Preserve PlatePY(BinaryResources.GetInt(0) - 1)
+            Dim P As Integer = BinaryResources.GetInt(21)
+            Dim Yi() As Double
+            SetYinputForPYresponse(PlatePY, ShaftPY, P, Yi)
+            ' Writes the combined load-settlement curve into bh.br(i), which the caller then
+            ' trims.
+            IterateSettlementsDetailedMethod(bh.br(i), PlatePY, ShaftPY, KAi, KA, Yi, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(71))
+
+        End Sub
+    End Class
+
+End Module

@@ -1,0 +1,420 @@
+Partial Module PileAnalysisModule4
+
+    Partial Public Class PileAnalyzer
+
+        Public Sub PerformSettlementAnalysis_CylinderDetailedModeTension(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef foundationLoad As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef myProPile As CodeTables.HelicalAnchor, ByRef pile As CodeTables.PileModel, ByRef Settlement As PileAnalysisModule3.PileAnalysisSettings, ByRef pyGrouting As PileResultCopier.PileAnalysis, ByVal OveralName As Boolean)
+            Dim QQ_BASE As Double = pile.CoordZ - (pile.Lfree + pile.Lfix) * Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim PP_Point As Double = pile.CoordX - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(pile.AnglePlan))
+            Dim RR_BASE As Double = pile.CoordY - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Sin(GeometryHelpers.ToRadians(pile.AnglePlan))
+            Dim POS() As PileResultCopier.PYCurve
+            Dim FirstMObilizationFlag As Integer = BinaryResources.GetInt(21)
+            Dim lastElementFEM As Integer = pile.HelixPlates.GetUpperBound(0)
+            Dim oUnitResponse As Double = pyGrouting.HelixStages(lastElementFEM).StageLengths(UID)
+            Dim pEy As Double = pile.HelixPlates(lastElementFEM).peu
+            Dim strainSoftening_EXP As Double = Settlement.Settlement_Shaft_EXP
+            Dim Strain_Softening_ResidualAlaRandolfMurphy As Double = Settlement.Settlement_Shaft_RM
+            Dim NumBEctorDiameters As Integer = 3
+            Dim PileResponses(lastElementFEM) As PileResultCopier.PYCurve
+
+            Dim i, k, CountNowDebugger As Integer
+            Dim PitemY As Double
+            Dim TotalStressPointAlongPile As Integer
+            Dim CalcDiameter As Double
+            Dim PP, PatY As Double
+            Dim FF, FF2 As Double
+            Dim LastTIP As Boolean
+            Dim DistanceFromStart As Double
+            Dim TipDisturbance As Double
+            Dim Hs() As Double
+
+            Call PassPtoPYresponse(PileResponses(lastElementFEM) _
+             , oUnitResponse, FirstMObilizationFlag, BinaryResources.GetDouble(478), False, 0.0#, 1.0#)
+
+            TipDisturbance = 1.0#
+            If Settlement.ConsiderDisturbanceEffects = True Then
+                TipDisturbance = CodeTables.PileHandler.Return_Installation_Distrurbance_EL_Tension(lastElementFEM)
+            End If
+
+            Call SetPYresponse_Plate(UID, PileResponses(lastElementFEM), pyGrouting.HelixStages(lastElementFEM), oUnitResponse, pEy, TipDisturbance, Settlement, NumBEctorDiameters, True, False, 0.0#, pile)
+            For i = 0 To lastElementFEM
+                PileResponses(i).POS = Math.Sqrt((pile.HelixPlates(i).X - PP_Point) ^ 2 + (pile.HelixPlates(i).Z - QQ_BASE) ^ 2 + (pile.HelixPlates(i).Y - RR_BASE) ^ 2)
+            Next i
+            CalcDiameter = myProPile.PipeDiameter
+            If pile.ShaftIsGrouted = True Then CalcDiameter = pile.ShaftGroutDiameter
+
+
+            'SET ALSO THE SHAFT FRICTION MOBILIZATION
+            Dim PER As Double = BinaryResources.GetDouble(10) * CalcDiameter * MyProject.ProjectInfo.Span
+            If pile.ShaftIsGrouted = False And myProPile.SectionType > 0 Then
+                PER = myProPile.PerimeterUser * MyProject.ProjectInfo.Span
+            End If
+            TotalStressPointAlongPile = pyGrouting.StressPoints(UID).ZCoord.GetUpperBound(0)
+
+            ReDim POS(TotalStressPointAlongPile - 1)
+            CountNowDebugger = -1
+            Dim InelasticFFs() As Double
+            ReDim InelasticFFs(TotalStressPointAlongPile - 1)
+            Dim Ff_temp As Double
+            Dim Ff2_Nak As Double
+            FF = 0.0#
+            Ff_temp = 0.0#
+
+            Dim SkipStrainSoftened As Boolean
+            If pile.ShaftIsGrouted = True And pile.ShaftGroutLimitLength = True Then SkipStrainSoftened = True
+            If myProPile.HasExternalPipe = True Then SkipStrainSoftened = True
+            If myProPile.HasExternalRC = True Then SkipStrainSoftened = True
+            If pile.GeneralType = 0 Then
+                If Not pile.MyFins Is Nothing Then
+                    If pile.MyFins.Count > 0 Then SkipStrainSoftened = True
+                End If
+            End If
+
+            For k = TotalStressPointAlongPile To 1 Step -1
+                CountNowDebugger += 1
+                PP = 0.0#
+                PatY = 0.0#
+                POS(CountNowDebugger).POS = Math.Sqrt((pyGrouting.StressPoints(UID).XCoord(k - 1) - PP_Point) ^ 2 + (pyGrouting.StressPoints(UID).ZCoord(k - 1) - QQ_BASE) ^ 2 + (pyGrouting.StressPoints(UID).YCoord(k - 1) - RR_BASE) ^ 2)
+                LastTIP = False
+                If POS(CountNowDebugger).POS > PileResponses(lastElementFEM).POS Then
+                    PP = 0.0#
+                    If SkipStrainSoftened = True Then
+                        Dim CalculatedPER1 As Double = Return_ShaftGroutPerimeterAtPoint(pyGrouting.StressPoints(UID), k - 1, myProPile, MyProject, pile, Nothing)
+                        Dim CalculatedPER2 As Double = Return_ShaftGroutPerimeterAtPoint(pyGrouting.StressPoints(UID), k, myProPile, MyProject, pile, Nothing)
+                        PER = BinaryResources.GetDouble(17) * (CalculatedPER1 + CalculatedPER2)
+                    End If
+                    PP = IntegrateStressPointsShaftFriction(pyGrouting.StressPoints(UID), k - 1, k, PER, PatY)
+                    FF2 += PP
+                Else
+                    If SkipStrainSoftened = True Then
+                        Dim CalculatedPER1 As Double = Return_ShaftGroutPerimeterAtPoint(pyGrouting.StressPoints(UID), k - 1, myProPile, MyProject, pile, Nothing)
+                        Dim CalculatedPER2 As Double = Return_ShaftGroutPerimeterAtPoint(pyGrouting.StressPoints(UID), k, myProPile, MyProject, pile, Nothing)
+                        PER = BinaryResources.GetDouble(17) * (CalculatedPER1 + CalculatedPER2)
+                    End If
+                    PP = IntegrateStressPointsCylinderFriction(pyGrouting.StressPoints(UID), k - 1, k, PatY, MyProject.ProjectInfo)
+                    LastTIP = True
+                    Ff2_Nak += PP
+                End If
+                FF = FF + PP
+                Ff_temp += PatY
+                Call PassPtoPYresponse(POS(CountNowDebugger) _
+                , PP, FirstMObilizationFlag, BinaryResources.GetDouble(478), False, 0.0#, 1.0#)
+
+                If PP > 0.0# Then
+                    PitemY = EarthPressure.SoilModel_ReturnE(pyGrouting.StressPoints(UID).SoilLayers(k), pyGrouting.StressPoints(UID).SVeff(k - 1), False) / 2.0# * (1.0# + pyGrouting.StressPoints(UID).SoilLayers(k).PoissonRatio)
+
+                    If LastTIP = False Then
+                        If pile.ShaftIsGrouted = True And pile.ShaftGroutLimitLength = True Then
+                            Dim CalculatedPER2 As Double = Return_ShaftGroutDiameterAtPoint(pyGrouting.StressPoints(UID), k, myProPile, MyProject, pile, OveralName, Nothing)
+                            Dim grPerRatio As Double = CalculatedPER2 / MyProject.ProjectInfo.Span
+                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.HelixPlates(0).D, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
+                             pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), grPerRatio, Settlement, pile)
+                        Else
+                            Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, CalcDiameter, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.HelixPlates(0).D, strainSoftening_EXP,
+                             Strain_Softening_ResidualAlaRandolfMurphy,
+                             pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), CalcDiameter, Settlement, pile)
+                        End If
+                    Else
+                        Dim L As Double = pyGrouting.StressPoints(UID).CylinderDiameters(CountNowDebugger)
+                        Dim perr As Double = BinaryResources.GetDouble(10) * L * MyProject.ProjectInfo.Span
+                        Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, perr, L, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pile.HelixPlates(0).D, strainSoftening_EXP,
+                             Strain_Softening_ResidualAlaRandolfMurphy,
+                             pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), L, Settlement, pile)
+                    End If
+                End If
+                If PatY > 0.0# Then
+                    DistanceFromStart = StressPointDistanceFromPileStart(pile, pyGrouting.StressPoints(UID), k - 1)
+                    InelasticFFs(CountNowDebugger) = Kaxial_Shaft(UID, myProPile, PatY, Settlement, MyProject.ProjectInfo, Settlement.Settlement_IncludeCorrosion, True, DistanceFromStart, pile, pyGrouting)
+                End If
+            Next k
+
+
+            'SET SHAFT TENSION PYRESPONSE
+            Dim tExtractFriction As Double = Kaxial_Shaft(UID, myProPile, pile.Lfree, Settlement, MyProject.ProjectInfo, Settlement.Settlement_IncludeCorrosion, True, pile.Lfree - 1.0#, pile, pyGrouting)
+
+            If lastElementFEM > 0 Then
+                NumBEctorDiameters = PileResponses(lastElementFEM).Displacement.GetUpperBound(0)
+                For i = 0 To lastElementFEM - 1
+                    ReDim PileResponses(i).Pressure(NumBEctorDiameters)
+                    Call GeometryHelpers.Array_Copy(PileResponses(lastElementFEM).Displacement, PileResponses(i).Displacement, 0.0#)
+                Next i
+            End If
+            'GET X-Y INPUT STRESS-STRAIN
+            Dim mode As Integer = BinaryResources.GetInt(21)
+            Call SetYinputForPYresponse(PileResponses, POS, mode, Hs)
+
+
+            Call IterateSettlementsDetailedMethod_TENSION(pyGrouting.SettlementCurves(UID), PileResponses, POS, InelasticFFs, tExtractFriction, Hs)
+
+            'GET THE SETTLEMENT RESPONSE AS IT HAS BEEN CALCMULATED
+            Dim maxsettlement As Double = Settlement.Settlement_Ymax
+            For i = 0 To pyGrouting.SettlementCurves(UID).Displacement.GetUpperBound(0)
+                If pyGrouting.SettlementCurves(UID).Displacement(i) > maxsettlement Then
+                    ReDim Preserve pyGrouting.SettlementCurves(UID).Displacement(i)
+                    ReDim Preserve pyGrouting.SettlementCurves(UID).Pressure(i)
+                    Exit For
+                End If
+            Next i
+
+            'CONVERT TO MM
+            GeometryHelpers.Array_Multiply(pyGrouting.SettlementCurves(UID).Displacement, BinaryResources.GetDouble(3))
+        End Sub
+
+        Public Sub IterateSettlements_SimpleCylinderMode(ByRef pResult As PileResultCopier.PYCurve, ByRef OckelWholeResponse_P_y As PileResultCopier.PYCurve, ByRef OckelAlteredResponse As PileResultCopier.PYCurve, ByRef Depth_FullPileDisplacement As Double, ByRef Depth_FullPileDisplacement_FORWALL As Double, ByRef RogerLinearEq As PileResultCopier.PYCurve, ByRef Depth_FullPileDisplacement_FORWALLBack As Double)
+            Dim TotalStressPointAlongPile As Integer
+            Dim k As Integer
+            TotalStressPointAlongPile = OckelWholeResponse_P_y.Displacement.GetUpperBound(0)
+            Call ResizePYresponse(pResult, TotalStressPointAlongPile)
+            pResult.Displacement(0) = 0.0#
+            pResult.Pressure(0) = 0.0#
+
+            Dim Pelement As Double
+            Dim Yelement As Double
+            Dim PatY As Double
+            Dim SpringCapacity As Double
+
+            For k = 1 To TotalStressPointAlongPile
+                Pelement = OckelWholeResponse_P_y.Pressure(k)
+                Yelement = OckelWholeResponse_P_y.Displacement(k)
+                If Depth_FullPileDisplacement > 0.0# Then
+                    SpringCapacity = DX_Spring(Pelement, Depth_FullPileDisplacement)
+                    Yelement = Yelement + SpringCapacity
+                End If
+                PatY = ReturnPatY(OckelAlteredResponse, Yelement)
+                Pelement = Pelement + PatY
+                'get the backfilling line
+                If RogerLinearEq.Pressure(1) > 0.0# Then
+                    PatY = ReturnPatY(RogerLinearEq, Yelement)
+                    Pelement = Pelement + PatY
+                    If Depth_FullPileDisplacement_FORWALLBack > 0.0# Then
+                        SpringCapacity = DX_Spring(Pelement, Depth_FullPileDisplacement_FORWALLBack)
+                        Yelement = Yelement + SpringCapacity
+                    End If
+                End If
+
+                If Depth_FullPileDisplacement_FORWALL > 0.0# Then
+                    SpringCapacity = DX_Spring(Pelement, Depth_FullPileDisplacement_FORWALL)
+                    Yelement = Yelement + SpringCapacity
+                End If
+                pResult.Pressure(k) = Pelement
+                pResult.Displacement(k) = Yelement
+            Next k
+        End Sub
+
+        Public Sub PerformSettlementAnalysis_PlateModeNH(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef foundationLoad As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef IsTension As Boolean, ByRef pile As CodeTables.PileModel, ByRef Settlement As PileAnalysisModule3.PileAnalysisSettings, ByRef pyGrouting As PileResultCopier.PileAnalysis, ByRef NonHelical As CountryLookup.ProjectModel)
+            Dim QQ_BASE As Double = pile.CoordZ - (pile.Lfree + pile.Lfix) * Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim PP_Point As Double = pile.CoordX - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(pile.AnglePlan))
+            Dim RR_BASE As Double = pile.CoordY - (pile.Lfree + pile.Lfix) * Math.Cos(GeometryHelpers.ToRadians(pile.Angle)) * Math.Sin(GeometryHelpers.ToRadians(pile.AnglePlan))
+            Dim P() As PileResultCopier.PYCurve
+            Dim k, CountNowDebugger As Integer
+            Dim PitemY As Double
+            Dim TotalStressPointAlongPile As Integer
+            Dim FirstMObilizationFlag As Integer = BinaryResources.GetInt(21)
+            Dim PP, PatY As Double
+            Dim PER As Double
+            Dim POS() As PileResultCopier.PYCurve
+            Dim InelasticPys() As Double
+            Dim oUnitResponse As Double = pyGrouting.TipStage.StageCapacities(UID)
+            Dim uPEy As Double = pyGrouting.TipStage.CorrectionFactor
+            Dim strainSoftening_EXP As Double = Settlement.Settlement_Shaft_EXP
+            Dim Strain_Softening_ResidualAlaRandolfMurphy As Double = Settlement.Settlement_Shaft_RM
+            Dim NumBEctorDiameters As Integer = 3
+            Dim pEy As Double = pyGrouting.TipStage.Depth
+            Dim NonHelicalFlag As Integer = 1
+            Dim PBeDisp As Double = 0.0#
+            Dim TipBearing As Boolean = False
+            Dim TipDisturbance As Double = 1.0#
+            Dim FF As Double
+            Dim STT2 As Double
+            Dim pExiounFunction As Double
+            Dim Hs() As Double
+
+            If IsTension = True Then
+                oUnitResponse = pyGrouting.TipStage.StageLengths(UID)
+                uPEy = pyGrouting.TipStage.CorrectionFactor
+                NonHelicalFlag = -1
+            Else
+                TipBearing = True
+                PBeDisp = pyGrouting.TipStage.ReturnNetPastPressure(UID)
+                If Settlement.ConsiderDisturbanceEffects = True Then
+                    If CodeTables.PileHandler IsNot Nothing Then
+                        TipDisturbance = CodeTables.PileHandler.Return_Installation_Distrurbance_EL(0)
+                    End If
+                End If
+                If Settlement.ConsiderCustomTipResponse = True Then
+                    TipDisturbance = Settlement.mTipElasticResponse
+                End If
+            End If
+
+            STT2 = 1.0#
+            If IsTension = True Then
+                If pyGrouting.TipStage.StageSoilLayers(UID).SoilType = BinaryResources.GetInt(16) Then STT2 = BinaryResources.GetDouble(320)
+            ElseIf pyGrouting.TipStage.StageSoilLayers(UID).SoilType = BinaryResources.GetInt(16) Then
+                STT2 = BinaryResources.GetDouble(308)
+            Else
+                If pyGrouting.PultGEO(UID) > BinaryResources.GetDouble(2742) * UnitConversions.DetermineUnitConvertorForce(2, MyProject.ProjectInfo.UnitSystem) Then
+                    STT2 = BinaryResources.GetDouble(485)
+                End If
+            End If
+
+            ReDim P(0)
+
+            Call PassPtoPYresponse(P(0), oUnitResponse, FirstMObilizationFlag, BinaryResources.GetDouble(478), TipBearing, PBeDisp, STT2)
+            Call SetPYresponse_Plate(UID, P(0), pyGrouting.TipStage, oUnitResponse, uPEy, TipDisturbance, Settlement, NumBEctorDiameters, True, TipBearing, PBeDisp, pile)
+            GeometryHelpers.Array_Copy(P(0).Pressure, pyGrouting.TipStage.PyResponsesTop(UID).Pressure, BinaryResources.GetDouble(3))
+            GeometryHelpers.Array_Copy(P(0).Displacement, pyGrouting.TipStage.PyResponsesTop(UID).Displacement, BinaryResources.GetDouble(3))
+
+
+            'SET ALSO THE SHAFT FRICTION MOBILIZATION
+            TotalStressPointAlongPile = pyGrouting.StressPoints(UID).ZCoord.GetUpperBound(0)
+            ReDim POS(TotalStressPointAlongPile - 1)
+            CountNowDebugger = -1
+            ReDim InelasticPys(TotalStressPointAlongPile - 1)
+
+            FF = 0.0#
+            For k = TotalStressPointAlongPile To 1 Step -1
+                CountNowDebugger += 1
+                PP = 0.0#
+                PatY = 0.0#
+                PER = BinaryResources.GetDouble(17) * (pyGrouting.StressPoints(UID).PileEccentricityRatio(k - 1) + pyGrouting.StressPoints(UID).PileEccentricityRatio(k))
+
+
+                PP = IntegrateStressPointsShaftFriction(pyGrouting.StressPoints(UID), k - 1, k, PER, PatY)
+                FF = FF + PP
+                Call PassPtoPYresponse(POS(CountNowDebugger) _
+                , PP, FirstMObilizationFlag, BinaryResources.GetDouble(478), False, 0.0#, 1.0#)
+
+                PitemY = EarthPressure.SoilModel_ReturnE(pyGrouting.StressPoints(UID).SoilLayers(k), pyGrouting.StressPoints(UID).SVeff(k - 1), True) / 2.0# * (1.0# + pyGrouting.StressPoints(UID).SoilLayers(k).PoissonRatio)
+
+                If PP > 0.0# Then
+                    Dim qz As Double = pyGrouting.StressPoints(UID).UpperGroutRatios(k)
+                    qz = Math.Max(qz, pyGrouting.StressPoints(UID).LowerGroutRatios(k))
+                    Dim grPerRatio As Double = qz
+                    Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pEy, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
+                        pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), grPerRatio, Settlement, pile)
+                End If
+                POS(CountNowDebugger).POS = Math.Sqrt((pyGrouting.StressPoints(UID).XCoord(k - 1) - PP_Point) ^ 2 + (pyGrouting.StressPoints(UID).ZCoord(k - 1) - QQ_BASE) ^ 2 + (pyGrouting.StressPoints(UID).YCoord(k - 1) - RR_BASE) ^ 2)
+
+                If PatY > 0.0# Then
+                    'FIND IF IT IS NON HELICAL SECTION TO MODIFY P-Y CURVE
+                    Call StressPointDistanceFromPileStart(pile, pyGrouting.StressPoints(UID), k - 1)
+                    If pile.Sections(pyGrouting.StressPoints(UID).SectionIndices(k - 1)).IsTampered = True Then
+                        Dim NonHelicalReducedC As Object = CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).NonHelicalIndices(k - 1)).Count(pyGrouting.StressPoints(UID).NonHelicalDepths(k - 1), pile.Sections(pyGrouting.StressPoints(UID).SectionIndices(k - 1)).PreviousSection, False) / CountryLookup.NonHelicalSections(pyGrouting.StressPoints(UID).NonHelicalIndices(k - 1)).Count
+                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pyGrouting.StressPoints(UID).NonHelicalIndices(k - 1)), NonHelical, PatY, MyProject.ProjectInfo, NonHelicalFlag, True, CSng(NonHelicalReducedC))
+                    Else
+                        InelasticPys(CountNowDebugger) = Kaxial_NH(CountryLookup.NonHelicalSections()(pyGrouting.StressPoints(UID).NonHelicalIndices(k - 1)), NonHelical, PatY, MyProject.ProjectInfo, NonHelicalFlag, False, BinaryResources.GetFloat(0))
+                    End If
+                End If
+            Next k
+            'GET X-Y INPUT STRESS-STRAIN
+            SetYinputForPYresponse(P, POS, Math.Max(FirstMObilizationFlag, BinaryResources.GetInt(21)), Hs)
+
+            IterateSettlementsDetailedMethod(pyGrouting.SettlementCurves(UID), P, POS, InelasticPys, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
+
+            If IsTension = True Then
+                'CONVERT TO MM
+                GeometryHelpers.Array_Multiply(pyGrouting.SettlementCurves(UID).Displacement, BinaryResources.GetDouble(3))
+
+                Dim res As Integer = pyGrouting.SettlementCurves(UID).Displacement.GetUpperBound(0)
+                If pyGrouting.SettlementCurves(UID).Displacement(res) = 0.0# Then
+                    ReDim Preserve pyGrouting.SettlementCurves(UID).Displacement(res - 1)
+                    ReDim Preserve pyGrouting.SettlementCurves(UID).Pressure(res - 1)
+                End If
+            End If
+
+
+        End Sub
+
+        Public Sub PerformSettlementAnalysis_NonLinearPileSection(ByRef UID As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef gwt As SoilCodeDefaults.SoilCodeSet, ByRef foundationLoad As BoringHelpers.Boring, ByRef pySoilprofiles As List(Of EarthPressure.SoilLayer2), ByRef IsTension As Boolean, ByRef pile As CodeTables.PileModel, ByRef Settlement As PileAnalysisModule3.PileAnalysisSettings, ByRef pyGrouting As PileResultCopier.PileAnalysis)
+            Dim QQ_BASE As Double = pile.CoordZ - (pile.Lfree + pile.Lfix) * Math.Sin(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+            Dim PP_Point As Double = pile.CoordX - (pile.Lfree + pile.Lfix) * Math.Cos(pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * Math.Cos(GeometryHelpers.ToRadians(pile.AnglePlan))
+            Dim RR_BASE As Double = pile.CoordY - (pile.Lfree + pile.Lfix) * Math.Cos(GeometryHelpers.ToRadians(pile.Angle)) * Math.Sin(GeometryHelpers.ToRadians(pile.AnglePlan))
+            Dim P() As PileResultCopier.PYCurve
+            Dim k, CountNowDebugger As Integer
+            Dim PitemY As Double
+            Dim TotalStressPointAlongPile As Integer
+            Dim FirstMObilizationFlag As Integer = BinaryResources.GetInt(21)
+            Dim punchFirstMObilizationFlag As Integer = BinaryResources.GetInt(21)
+            If pile.GeneralType = 2 Then punchFirstMObilizationFlag = BinaryResources.GetInt(41)
+            Dim PP, PatY As Double
+            Dim PER As Double
+            Dim POS() As PileResultCopier.PYCurve
+            Dim lastElementFEM As Integer = 0
+            Dim oUnitResponse As Double = pyGrouting.TipStage.StageCapacities(UID)
+            Dim uPEy As Double = pyGrouting.TipStage.CorrectionFactor
+            Dim pEy As Double = pyGrouting.TipStage.Depth
+            Dim strainSoftening_EXP As Double = Settlement.Settlement_Shaft_EXP
+            Dim Strain_Softening_ResidualAlaRandolfMurphy As Double = Settlement.Settlement_Shaft_RM
+            Dim NumBEctorDiameters As Integer = 3
+
+            Dim PBeDisp As Double = 0.0#
+            Dim TipBearing As Boolean = False
+            Dim TipDisturbance As Double = 1.0#
+            Dim FF As Double
+            Dim pExiounFunction As Double
+            Dim Hs() As Double
+            If IsTension = True Then
+                oUnitResponse = pyGrouting.HelixStages(0).StageLengths(UID)
+                uPEy = pile.HelixPlates(0).peu
+            Else
+                TipBearing = True
+                PBeDisp = pyGrouting.TipStage.ReturnNetPastPressure(UID)
+                If Settlement.ConsiderDisturbanceEffects = True Then
+                    If CodeTables.PileHandler IsNot Nothing Then
+                        TipDisturbance = CodeTables.PileHandler.Return_Installation_Distrurbance_EL(0)
+                    End If
+                End If
+                If Settlement.ConsiderCustomTipResponse = True Then
+                    TipDisturbance = Settlement.mTipElasticResponse
+                End If
+            End If
+
+            ReDim P(lastElementFEM)
+
+
+            Call PassPtoPYresponse(P(0), oUnitResponse, punchFirstMObilizationFlag, BinaryResources.GetDouble(478), TipBearing, PBeDisp, 1.0#)
+            Call SetPYresponse_Plate(UID, P(0), pyGrouting.TipStage, oUnitResponse, uPEy, TipDisturbance, Settlement, NumBEctorDiameters, True, TipBearing, PBeDisp, pile)
+            GeometryHelpers.Array_Copy(P(0).Pressure, pyGrouting.TipStage.PyResponsesTop(UID).Pressure, BinaryResources.GetDouble(3))
+            GeometryHelpers.Array_Copy(P(0).Displacement, pyGrouting.TipStage.PyResponsesTop(UID).Displacement, BinaryResources.GetDouble(3))
+
+            'SET ALSO THE SHAFT FRICTION MOBILIZATION
+            TotalStressPointAlongPile = pyGrouting.StressPoints(UID).ZCoord.GetUpperBound(0)
+            ReDim POS(TotalStressPointAlongPile - 1)
+            CountNowDebugger = -1
+
+            FF = 0.0#
+            For k = TotalStressPointAlongPile To 1 Step -1
+                CountNowDebugger += 1
+                PP = 0.0#
+                PatY = 0.0#
+                PER = BinaryResources.GetDouble(17) * (pyGrouting.StressPoints(UID).PileEccentricityRatio(k - 1) + pyGrouting.StressPoints(UID).PileEccentricityRatio(k))
+                PP = IntegrateStressPointsShaftFriction(pyGrouting.StressPoints(UID), k - 1, k, PER, PatY)
+                FF = FF + PP
+                Call PassPtoPYresponse(POS(CountNowDebugger) _
+                , PP, FirstMObilizationFlag, BinaryResources.GetDouble(478), False, 0.0#, 1.0#)
+
+                PitemY = EarthPressure.SoilModel_ReturnE(pyGrouting.StressPoints(UID).SoilLayers(k), pyGrouting.StressPoints(UID).SVeff(k - 1), True) / 2.0# * (1.0# + pyGrouting.StressPoints(UID).SoilLayers(k).PoissonRatio)
+
+                If PP > 0.0# Then
+                    Dim qz As Double = pyGrouting.StressPoints(UID).UpperGroutRatios(k)
+                    qz = Math.Max(qz, pyGrouting.StressPoints(UID).LowerGroutRatios(k))
+                    Dim grPerRatio As Double = qz
+                    Call SetPYresponse_ShaftFriction(POS(CountNowDebugger), PitemY, PER, grPerRatio, NumBEctorDiameters, PP, PatY, MyProject.ProjectInfo, pEy, strainSoftening_EXP, Strain_Softening_ResidualAlaRandolfMurphy,
+                        pyGrouting.StressPoints(UID).SoilLayers(k).Model, pyGrouting.StressPoints(UID).SoilLayers(k).UseStrainSoftening, pyGrouting.StressPoints(UID).SoilLayers(k), grPerRatio, Settlement, pile)
+                End If
+                POS(CountNowDebugger).POS = Math.Sqrt((pyGrouting.StressPoints(UID).XCoord(k - 1) - PP_Point) ^ 2 + (pyGrouting.StressPoints(UID).ZCoord(k - 1) - QQ_BASE) ^ 2 + (pyGrouting.StressPoints(UID).YCoord(k - 1) - RR_BASE) ^ 2)
+            Next k
+
+            Dim tofRef As Boolean = True
+            If pile.GeneralType = 2 Then tofRef = False
+
+            SetYinputForPYresponse(P, POS, punchFirstMObilizationFlag, Hs)
+            If Not pile.GeneralType = 2 Then
+                IterateSettlementsDetailedMethod_NLstrSECTION(tofRef, pyGrouting.SettlementCurves(UID), P, POS, pyGrouting.StressPoints(UID).PYResponsesS, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
+            Else
+                IterateSettlementsPlateBaseNoShaft_NLstrSECTION(pyGrouting.SettlementCurves(UID), P, POS, pyGrouting.StressPoints(UID).PYResponsesS, pExiounFunction, Hs, False, BinaryResources.GetInt(71))
+            End If
+        End Sub
+
+    End Class
+
+End Module

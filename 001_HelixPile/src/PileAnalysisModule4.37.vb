@@ -1,0 +1,291 @@
+Partial Module PileAnalysisModule4
+    Partial Public Class PileAnalyzer
+
+        '###################################################### PILES AND PILE GROUPS ########################################
+        Public Sub CalculateStructuralCapacityWithCodesStressPoints(ByRef loadIndex As Integer,
+                                                                    ByRef pile As CodeTables.PileModel,
+                                                                    ByRef project As SummaryTableBuilder.DesignSection,
+                                                                    ByRef anchors() As CodeTables.HelicalAnchor,
+                                                                    ByRef pileResults As PileResultCopier.StressPoint,
+                                                                    ByRef settings As PileAnalysisModule3.PileAnalysisSettings,
+                                                                    ByRef analysis As PileResultCopier.PileAnalysis,
+                                                                    ByRef loadGroup As Loads.LoadGroup,
+                                                                    ByVal recalculate As Boolean,
+                                                                    ByVal findCritical As Boolean,
+                                                                    ByRef model As CountryLookup.ProjectModel)
+
+            Dim upperBound As Integer = pileResults.PYpileRES.GetUpperBound(0)
+            Dim reports() As FormulaFormatting.FractionBuilder
+            ReDim reports(0 To upperBound)
+
+            Dim generalType As Integer = pile.GeneralType
+
+            'Perform strength check interaction for loadgroup
+            Select Case generalType
+                Case 0 'Non helical section
+                    Dim sectionIndex As Integer
+                    If recalculate And EnableAdvancedChecks = False Then
+                        Dim sectionCount As Integer = CountryLookup.NonHelicalSections.Count
+                        For sectionIndex = 1 To sectionCount Step 1
+                            If model.NonHelicalSections(sectionIndex - 1).SECTION_TYPE = 2 Or model.NonHelicalSections(sectionIndex - 1).SECTION_TYPE = 15 Then
+                                model.NonHelicalSections(sectionIndex - 1).RCAreaCalculations(project.ConcCodeIndex)
+                            End If
+                        Next
+                        SetMPlsForNonHelicalSections(project, model)
+                    End If
+
+                    If Me.Deflections Is Nothing Then SetMPlsForNonHelicalSections(project, model)
+
+                    For i1 = 0 To upperBound
+                        reports(i1) = New FormulaFormatting.FractionBuilder
+                    Next
+
+                    CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(loadIndex, pile, project, anchors, reports, pileResults,
+                                                                     settings.UseMobAxialForSTRcheckAxial, analysis, loadGroup, settings, model)
+
+                    If settings.PileSTRcode >= 0 Then
+                        'Here we have to select for every point the same dummy Y to end up with the correct structural capacity variation for the
+                        'steel or Non helical RC section.
+                        Dim Ypilecode As Integer = 1
+                        If analysis.Fx(loadIndex) < BinaryResources.GetDouble(8) Then Ypilecode = -1
+
+                        analysis.MyXML(loadIndex).Add_SimpleText("Structural Capacities Axial Check for " & BuildingCodeTables.Standards(settings.PileSTRcode).CodeName)
+                        Dim r As New FormulaFormatting.FractionBuilder
+                        AxialCapacityWithPileSTRcode_NH(pile, loadIndex, Ypilecode, BuildingCodeTables.Standards(settings.PileSTRcode), project.ProjectInfo, r, False, analysis, settings, model)
+                    End If
+
+                    If settings.UseMobAxialForSTRcheckAxial = True Then
+                        Dim PallSTR_mob As Double
+                        analysis.MyXML(loadIndex).Add_SimpleText("Structural Checks for MOBILIZED Axial Capacity")
+                        Dim PASS As Double = PerformSTRcheckMOBILIZED(pileResults, PallSTR_mob)
+
+                        analysis.PallSTR(loadIndex) = PallSTR_mob
+
+                        If analysis.Fx(loadIndex) >= BinaryResources.GetDouble(8) Then
+                            analysis.o(loadIndex) = PASS
+                        Else
+                            analysis.p(loadIndex) = PASS
+                        End If
+
+                    End If
+
+                Case 1 'Symmetric geometrical or helical sections
+                    Dim extraIndex As Integer
+                    If recalculate And EnableAdvancedChecks = False Then
+                        For extraIndex = 0 To model.ExtraSettings.GetUpperBound(0)
+                            If model.ExtraSettings(extraIndex).HasExternalRC = True Then
+                                model.ExtraSettings(extraIndex).ParametrizationConcreteDetailedSection(project.ConcCodeIndex, model)
+                            End If
+                        Next
+                    End If
+
+                    For a1 = 0 To upperBound
+                        reports(a1) = New FormulaFormatting.FractionBuilder
+                        CalculateStructuralCapacityWithCodesStressPoint(loadIndex, pile, project, anchors, reports(a1), pileResults, a1, loadGroup, analysis)
+                    Next
+                Case 2 'in case we want to check only capacities of the piles
+                    analysis.MyXML(loadIndex).Add_SimpleText("Check only axial capacity - That means the LOADGROUPS are in terms of pile axial capacity...")
+            End Select
+
+            If findCritical = True Then
+                'select the stress point with the largest stress
+                Dim index As Integer = -1
+                Dim mybig As Double
+                For a1 = 0 To upperBound
+                    If pileResults.PYpileRES(a1).StressCheck > mybig Then
+                        index = a1
+                        mybig = pileResults.PYpileRES(a1).StressCheck
+                    End If
+                Next
+                If index >= 0 Then
+                    analysis.MyXML(loadIndex).Add_SimpleText(ReporterStrings.rpt198 & " ")
+                    analysis.MyXML(loadIndex).Formulas.AddRange(reports(index).Formulas)
+                End If
+            End If
+
+            analysis.CriticalStructural = Math.Max(analysis.CriticalStructural, analysis.n(loadIndex))
+            analysis.StressCheckMax = Math.Max(analysis.StressCheckMax, analysis.CriticalStructural)
+
+        End Sub
+        Public Sub CalculateStructuralCapacityWithCodesStressPoint(ByRef loadIndex As Integer,
+                                                                   ByRef pile As CodeTables.PileModel,
+                                                                   ByRef project As SummaryTableBuilder.DesignSection,
+                                                                   ByRef anchors() As CodeTables.HelicalAnchor,
+                                                                   ByRef report As FormulaFormatting.FractionBuilder,
+                                                                   ByRef pileResults As PileResultCopier.StressPoint,
+                                                                   ByRef pointIndex As Integer,
+                                                                   ByRef loadGroup As Loads.LoadGroup,
+                                                                   ByRef analysis As PileResultCopier.PileAnalysis)
+
+            Dim beamLoad As BeamLoadFunctions.BeamLoad = Nothing
+            Dim checkData As SteelBeamXml.BeamCheckData = Nothing
+            Dim beamSection As SteelBeamXml.SteelBeamSection = Nothing
+
+            report.Add_SimpleText("Stress Check Elevation (beta loading condition) Z = " & Math.Round(pileResults.ZCoord(pointIndex), 2) & " Counter:" & pointIndex)
+
+            'steel
+            PassToSteelBeam(beamSection, anchors(pile.Index), loadIndex, pileResults.PYpileRES(pointIndex).SECTION_TYPE, analysis)
+
+            If loadGroup.AxialPrimary(loadIndex) > BinaryResources.GetDouble(8) Then
+                report.Add_SimpleText("PWPR resultant Load Group: " & loadIndex)
+                report.Add_SimpleEqual("Neutrum_Path_W_PR", "=", Math.Round(loadGroup.AxialPrimary(loadIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
+                PassLoadToBeamLoad(loadGroup, beamLoad, loadIndex, False)
+
+                beamLoad.MomentX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MTOP_XX), Math.Abs(Math.Abs(pileResults.PYpileRES(pointIndex).MomentBottom)))
+                beamLoad.MomentY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MomentYYTop), Math.Abs(pileResults.PYpileRES(pointIndex).MomentYYBottom))
+                beamLoad.ShearX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).ShearTop), Math.Abs(pileResults.PYpileRES(pointIndex).ShearBottom))
+                beamLoad.ShearY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).ShearYYTop), Math.Abs(pileResults.PYpileRES(pointIndex).ShearYYBottom))
+
+            Else
+
+                report.Add_SimpleText(ReporterStrings.rpt199 & loadIndex)
+                report.Add_SimpleEqual("Neutrum_Path_W_PR", "=", Math.Round(-loadGroup.AxialPrimary(loadIndex), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.Project3D.GeneralInfo.b)
+                PassLoadToBeamLoad(loadGroup, beamLoad, loadIndex, True)
+
+                beamLoad.MomentX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MTOP_XX), Math.Abs(Math.Abs(pileResults.PYpileRES(pointIndex).MomentBottom)))
+                beamLoad.MomentY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).MomentYYTop), Math.Abs(pileResults.PYpileRES(pointIndex).MomentYYBottom))
+                beamLoad.ShearX = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).ShearTop), Math.Abs(pileResults.PYpileRES(pointIndex).ShearBottom))
+                beamLoad.ShearY = Math.Max(Math.Abs(pileResults.PYpileRES(pointIndex).ShearYYTop), Math.Abs(pileResults.PYpileRES(pointIndex).ShearYYBottom))
+
+            End If
+
+            Dim safetyFactor As Double = BinaryResources.GetDouble(9)
+
+            If SteelCodes.CodeRecords(project.SteelCodeIndex).IsEnabled And project.Stages(loadIndex).UseWallFS = True Then
+                safetyFactor = project.Stages(loadIndex).FS_STR_Wall
+                MultiplyBeamLoadsByFactor(beamLoad, safetyFactor)
+                report.Add_SimpleEqual("Safety_Factor_STR", "=", Math.Round(safetyFactor, 2), "(=1/STRcap ) Safety factor Reduced equal to Zero due to wall friction")
+            End If
+
+            PassBeamCheckOptions(checkData, loadIndex, project, analysis)
+
+            Dim useUnbraced As Boolean = False
+            If anchors(pile.Index).HasExternalPipe And pile.UnbracedMainShaftDoNotUse Then
+                Select Case pileResults.PYpileRES(pointIndex).SECTION_TYPE
+                    Case 0
+                        useUnbraced = True
+
+                    Case 2
+                        useUnbraced = True
+
+                    Case 1
+                        useUnbraced = True
+                End Select
+                If useUnbraced = True Then
+                    checkData.Lb = BinaryResources.GetDouble(241)
+                    checkData.Ltotal = BinaryResources.GetDouble(241)
+                    checkData.Lx = BinaryResources.GetDouble(241)
+                    checkData.Ly = BinaryResources.GetDouble(241)
+
+                    report.Add_SimpleText("Unbraced main shaft length given by the user")
+                    report.Add_SimpleEqual("Unbraced_Main_Shaft_given_from_User", "=", Math.Round(BinaryResources.GetDouble(241), 2), CountryLookup.Project3D.GeneralInfo.pan & " unbraced length (NO DEBUG - MUST BE FIXED!)")
+                End If
+            End If
+
+            Dim bPASS As Boolean = True
+            If anchors(pile.Index).HasExternalRC = True Then
+
+                If pileResults.PYpileRES(pointIndex).SECTION_TYPE = 16 Or pileResults.PYpileRES(pointIndex).SECTION_TYPE = 17 Then
+                    bPASS = False
+                End If
+            End If
+
+
+            If bPASS = True Then
+                Dim beamChecker As New SteelDesignChecks.BeamChecker
+                Dim checkLog As String = Nothing
+
+                'find critical values
+                Dim NA As Double
+
+                beamChecker.Analyze_SteelBeamComb(beamSection, beamLoad, checkData, checkLog, SteelCodes.CodeRecords(project.SteelCodeIndex), project.ProjectInfo.UnitSystem, 0, False, report, project.ProjectInfo)
+                NA = checkData.StressCheck
+
+                pileResults.PYpileRES(pointIndex).McapXX = beamChecker.Mall_SteelBeam(beamSection, SteelCodes.CodeRecords(project.SteelCodeIndex), checkData, beamLoad.AxialForce, project.ProjectInfo.UnitSystem, beamLoad.MomentX, beamLoad.MomentY, False, 0, report, beamLoad.ShearX, project.ProjectInfo, beamLoad.ShearY)
+                If pile.IsHelical = True Then checkData.TorsionalDemand = checkData.SlendernessRatio
+
+                pileResults.PYpileRES(pointIndex).McapYY = checkData.TorsionalDemand
+                pileResults.PYpileRES(pointIndex).Pcap = checkData.Pa
+                pileResults.PYpileRES(pointIndex).VcapBOT = checkData.Utilization
+                pileResults.PYpileRES(pointIndex).VcapTOP = checkData.Utilization
+                pileResults.PYpileRES(pointIndex).ai = checkData.Deflection
+                pileResults.PYpileRES(pointIndex).ah = checkData.Deflection
+
+                If safetyFactor <> BinaryResources.GetDouble(9) Then
+                    pileResults.PYpileRES(pointIndex).McapXX *= (BinaryResources.GetDouble(9) / safetyFactor)
+                    pileResults.PYpileRES(pointIndex).McapYY *= (BinaryResources.GetDouble(9) / safetyFactor)
+                    pileResults.PYpileRES(pointIndex).Pcap *= (BinaryResources.GetDouble(9) / safetyFactor)
+                    pileResults.PYpileRES(pointIndex).VcapBOT *= (BinaryResources.GetDouble(9) / safetyFactor)
+                    pileResults.PYpileRES(pointIndex).VcapTOP = pileResults.PYpileRES(pointIndex).VcapBOT
+                    pileResults.PYpileRES(pointIndex).ai *= (BinaryResources.GetDouble(9) / safetyFactor)
+                    pileResults.PYpileRES(pointIndex).ah = pileResults.PYpileRES(pointIndex).ai
+                End If
+
+
+                pileResults.PYpileRES(pointIndex).StressCheck = Math.Max(checkData.StressCheck, NA)
+                analysis.n(loadIndex) = Math.Max(Math.Max(analysis.n(loadIndex), checkData.StressCheck), NA)
+
+                Exit Sub
+            End If
+
+            Dim NASTR As Double = BinaryResources.GetDouble(8)
+            Dim NASTRshear As Double = BinaryResources.GetDouble(8)
+            CheckStressPointForConcreteSection(loadIndex, beamLoad, pileResults, pointIndex, project, report, anchors(pile.Index).ConcreteSection, anchors(pile.Index).PrimaryEnvelope, anchors(pile.Index).SecondaryEnvelope, NASTR, NASTRshear, analysis)
+
+        End Sub
+
+        Public Sub CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(ByRef loadIndex As Integer,
+                                                                            ByRef pile As CodeTables.PileModel,
+                                                                            ByRef project As SummaryTableBuilder.DesignSection,
+                                                                            ByRef anchors() As CodeTables.HelicalAnchor,
+                                                                            ByRef reports() As FormulaFormatting.FractionBuilder,
+                                                                            ByRef pileResults As PileResultCopier.StressPoint,
+                                                                            ByVal useMobilized As Boolean,
+                                                                            ByRef analysis As PileResultCopier.PileAnalysis,
+                                                                            ByRef loadGroup As Loads.LoadGroup,
+                                                                            ByRef settings As PileAnalysisModule3.PileAnalysisSettings, ByRef model As CountryLookup.ProjectModel)
+
+            For i1 As Integer = 0 To pileResults.XCoord.GetUpperBound(0)
+                reports(i1) = New FormulaFormatting.FractionBuilder
+
+                CalculateStructuralCapacityWithCodesStressPointNH(loadIndex, pile, project, anchors, reports(i1), pileResults, i1, settings.UseMobAxialForSTRcheckAxial, analysis, loadGroup, False, Deflections, Moments, model)
+            Next
+        End Sub
+
+
+        Public Sub SetMPlsForNonHelicalSections(ByRef project As SummaryTableBuilder.DesignSection,
+                                                ByRef model As CountryLookup.ProjectModel)
+            Dim lastIndex As Integer = CountryLookup.NonHelicalSections.Count - 1
+            ReDim Deflections(0 To lastIndex)
+            ReDim Moments(0 To lastIndex)
+
+            Dim shearCalc As New ShearDesign.ShearCalculator
+            'Set the MAT FACTOR for the Pl.Mpls calculations:
+            Dim concreteCode As ConcreteCodeDefaults.ConcreteCode = SlabDesign.MaterialCodes(project.ConcCodeIndex)
+            Dim PHImat As Integer
+            If concreteCode.IsACI = True Then
+                PHImat = 3
+            ElseIf concreteCode.IsEC2 = True Then
+                PHImat = 0
+            End If
+            shearCalc.LastStatus = PHImat
+
+            Dim phiFactor As Double = CodeSettings.CodeSetting.Return_PHI_MAT(True, True)
+            For sectionIndex As Integer = 0 To lastIndex
+                If model.NonHelicalSections(sectionIndex).SECTION_TYPE <> 2 AndAlso model.NonHelicalSections(sectionIndex).SECTION_TYPE <> 15 Then
+                    Dim section As New SectionModule.ConcreteSection(0)
+                    section = CType(model.NonHelicalSections(sectionIndex).Section, SectionModule.ConcreteSection)
+                    If section.HasSteelBeams = True Then
+
+                        section.SetReinforcementLayerAreas()
+
+                        shearCalc.CompositeSectionSetMplMpls(section, concreteCode, New FormulaFormatting.FractionBuilder, Nothing, False, False, BinaryResources.GetDouble(8), False, project.ProjectInfo, False, Deflections(sectionIndex), Moments(sectionIndex), phiFactor, model.RebarSteel, model.Concrete, model)
+                    End If
+                End If
+            Next
+
+        End Sub
+        '###################################################### PILES AND PILE GROUPS ########################################
+    End Class
+
+End Module

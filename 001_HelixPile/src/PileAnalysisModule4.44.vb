@@ -1,0 +1,328 @@
+Partial Friend Module PileAnalysisModule4
+    Partial Public Class PileAnalyzer
+
+#Region "Adjust Stress Design Shear"
+        Public Sub AdjustStressDesignShearCPT_ElsamiFellenius_method(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef CLateralDesignStandard As SoilCodeDefaults.SoilCodeSet, ByRef CLateralFoundation As PileResultCopier.StressPoint, ByRef CLateralSettings As PileAnalysisModule3.PileAnalysisSettings)
+
+            Dim capacityFormula As New CapacityFormulas.ShaftCapacity()
+            Dim WorkingBoundary As Double = CDbl(CallByName(CountryLookup.NonHelicalSections(CLateralFoundation.ab(0)), TextDecoder.Decode("", 57438), CallType.Get))
+            Dim pp As Double
+
+            For sp As Integer = 1 To CLateralFoundation.SVeff.GetUpperBound(0)
+                If CLateralFoundation.SVeff(sp) > BinaryResources.GetDouble(8) Then
+                    Dim sampleindex As Integer = sp - 1
+                    Exit For
+                End If
+            Next
+
+            WorkingBoundary *= CProject.ProjectInfo.x
+
+            For s As Integer = 0 To CLateralFoundation.SoilLayers.GetUpperBound(0)
+                If CLateralFoundation.SoilLayers(s).qC >= BinaryResources.GetDouble(8) Then
+                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, CLateralFoundation.XCoord(s), CProject) - CLateralFoundation.ZCoord(s)
+                    If pp >= BinaryResources.GetDouble(8) Then
+                        CLateralFoundation.d(s) = capacityFormula.Returnfs(CLateralFoundation.SoilLayers(s).qS, CLateralFoundation.SoilLayers(s).qC, CProject.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, WorkingBoundary)
+                    End If
+                End If
+            Next
+        End Sub
+
+        Public Sub AdjustStressDesignShearCPT_DUCTILE_DRIVEN_TRM(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef CLateralDesignStandard As SoilCodeDefaults.SoilCodeSet, ByRef CLateralFoundation As PileResultCopier.StressPoint, ByRef CLateralSettings As PileAnalysisModule3.PileAnalysisSettings)
+
+            Dim capacityCalculator As New PileCapacityStatic.PileCapacityCalculator()
+            Dim WorkingBoundary As Double = CDbl(CallByName(CountryLookup.NonHelicalSections(CLateralFoundation.ab(0)), TextDecoder.Decode("", 58906), CallType.Get))
+            Dim pp As Double
+
+            For sp As Integer = 1 To CLateralFoundation.SVeff.GetUpperBound(0)
+                If CLateralFoundation.SVeff(sp) > BinaryResources.GetDouble(8) Then
+                    Dim sampleindex As Integer = sp - 1
+                    Exit For
+                End If
+            Next
+
+            WorkingBoundary *= CProject.ProjectInfo.x
+
+            For s As Integer = 0 To CLateralFoundation.SoilLayers.GetUpperBound(0)
+                If CLateralFoundation.SoilLayers(s).qC >= BinaryResources.GetDouble(8) Then
+                    pp = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, CLateralFoundation.XCoord(s), CProject) - CLateralFoundation.ZCoord(s)
+                    If pp >= BinaryResources.GetDouble(8) Then
+                        CLateralFoundation.d(s) = capacityCalculator.Returnfs(CLateralFoundation.SoilLayers(s).SoilType, CLateralFoundation.SoilLayers(s).qC, CProject.ProjectInfo, CLateralSettings.CPT_fs_PercentToUpper, pp, CLateralFoundation.SoilLayers(s).SVeff)
+                    End If
+                End If
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Adjust supported soil shear stress for each soil layer of the pile element
+        ''' </summary>
+        Public Sub AdjustStressDesignShearCPT_GermanMethod(ByVal WallSpecies As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef CSoilModel As CptAnalysis.CptSounding, ByRef CLateralDesignStandard As SoilCodeDefaults.SoilCodeSet, ByRef CLateralFoundation As PileResultCopier.StressPoint, ByRef UnitSystem As Integer, ByRef UseShearEnhancedCapacity As Boolean, Optional ByVal ApplyGroundImprovement As Boolean = False, Optional ByVal IsItPreLoading As Boolean = False)
+
+            Dim i As Integer
+
+            For i = 0 To CLateralFoundation.SoilLayers.GetUpperBound(0)
+                If CLateralFoundation.SoilLayers(i).qC >= BinaryResources.GetDouble(8) Then
+                    Dim sectionType = CType(CallByName(CountryLookup.NonHelicalSections(CLateralFoundation.ab(i)), TextDecoder.Decode("", 63693), CallType.Get), SectionModule.ConcreteSection).Type
+                    Dim su As Double = CLateralFoundation.SoilLayers(i).Su
+                    Dim pp As Double = SurfaceCalculations.Y_SurfaceGeneral(WallSpecies, CLateralFoundation.XCoord(i), CProject) - CLateralFoundation.ZCoord(i)
+                    Dim sampleIndex As Integer = CSoilModel.FindIndexAtDepth(pp)
+                    Dim isCohesive As Boolean = False
+                    If sampleIndex >= 0 Then
+                        su = CSoilModel.LogPoints(sampleIndex).MeanSu
+                        If su > BinaryResources.GetDouble(8) Then
+                            isCohesive = True
+                        End If
+                    ElseIf CLateralFoundation.SoilLayers(i).SoilType = 1 Then
+                        isCohesive = True
+                    End If
+                    CLateralFoundation.d(i) = PileResistanceTables.PileResistanceCalculator.Return_fs(UnitSystem, CLateralFoundation.SoilLayers(i).qC, isCohesive, CProject.ProjectInfo, CProject.Stages(WallSpecies).d.CPT_fs_PercentToUpper, UseShearEnhancedCapacity, ApplyGroundImprovement, su, IsItPreLoading)
+                End If
+            Next
+
+        End Sub
+#End Region
+
+        Public Sub CalculateCorrosionThickness(ByRef CalculatedPhase As Integer, ByRef CLateralFoundation As CodeTables.HelicalAnchor, ByRef CLateralDesignStandard As PileAnalysisModule3.PileAnalysisSettings, ByRef CAnchor As CodeTables.PileModel, ByRef LaterCalcAnchor As PileResultCopier.PileAnalysis)
+
+            Dim TGalvonized As Double = CAnchor.Tgalvanize
+
+            'UNIT CALCULATIONS
+            If CountryLookup.GeneralInfo().UnitSystem = 1 Then
+                TGalvonized *= BinaryResources.GetDouble(240)
+            Else
+                TGalvonized *= BinaryResources.GetDouble(16) * UnitConversions.MaterialTable(0).Dx / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).Dx
+            End If
+
+            Dim ThLoss As Double
+            Dim CorrosionLoss As Double
+            Select Case CLateralDesignStandard.CorrosionApproach
+                Case 0 'ICC METHOD
+                    If CAnchor.Tgalvanize > BinaryResources.GetDouble(8) AndAlso CAnchor.ProtectionType = 0 Then
+                        ThLoss = ThicknessLoss_ICC_AC358(CAnchor.ProtectionType, CLateralDesignStandard.TimeDesign, CountryLookup.Project3D.GeneralInfo)
+                        If ThLoss > TGalvonized * BinaryResources.GetDouble(11) Then
+                            ThLoss = TGalvonized * BinaryResources.GetDouble(11) 'Zinc depletion check AC358
+
+                            'Equivalent time for bare steel loss after the zinc is depleted
+                            Dim tbar As Double = CLateralDesignStandard.TimeDesign - TimeFrom_ThicknessLoss_ICC_AC358(CAnchor.ProtectionType, TGalvonized * BinaryResources.GetDouble(11), CountryLookup.Project3D.GeneralInfo)
+
+                            CorrosionLoss = ThicknessLoss_ICC_AC358(1, tbar, CountryLookup.Project3D.GeneralInfo)
+                        End If
+                        ThLoss *= BinaryResources.GetDouble(17)
+                    End If
+
+                    If CAnchor.ProtectionType = 1 Or CAnchor.Tgalvanize = BinaryResources.GetDouble(8) Or CAnchor.ProtectionType = BinaryResources.GetInt(3) Then
+                        CorrosionLoss = ThicknessLoss_ICC_AC358(CAnchor.ProtectionType, CLateralDesignStandard.TimeDesign, CountryLookup.Project3D.GeneralInfo)
+                    End If
+
+                Case 1
+                    If CAnchor.Tgalvanize > BinaryResources.GetDouble(8) AndAlso CAnchor.ProtectionType = 0 Then
+                        ThLoss = ThicknessLoss_AASHTO_Galvanizing(CLateralDesignStandard.TimeDesign, CountryLookup.Project3D.GeneralInfo)
+                        If ThLoss > CAnchor.Tgalvanize Then
+                            CorrosionLoss = ThicknessLoss_AASHTO_BareSteel(CLateralDesignStandard.TimeDesign - TimeFrom_ThicknessLossGalvanizing_AASHTO(TGalvonized * BinaryResources.GetDouble(11), CountryLookup.Project3D.GeneralInfo), CountryLookup.Project3D.GeneralInfo) * BinaryResources.GetDouble(11)
+                        End If
+                    End If
+
+                    If CAnchor.ProtectionType = 1 Or CAnchor.Tgalvanize = BinaryResources.GetDouble(8) Or CAnchor.ProtectionType = BinaryResources.GetInt(3) Then
+                        Dim tb As Double = CLateralDesignStandard.TimeDesign
+                        If CAnchor.ProtectionType = BinaryResources.GetInt(3) Then
+                            tb = Math.Max(BinaryResources.GetDouble(8), tb - BinaryResources.GetDouble(487))
+                        End If
+                        CorrosionLoss = ThicknessLoss_AASHTO_BareSteel(tb, CountryLookup.Project3D.GeneralInfo) * BinaryResources.GetDouble(11)
+                    End If
+                Case 2
+                    'AS 2159-2009
+                    CorrosionLoss = ThicknessLoss_AS_2159_2009(CLateralDesignStandard.ExposureClassification, CLateralDesignStandard.TimeDesign, CountryLookup.Project3D.GeneralInfo)
+
+            End Select
+
+            If CLateralFoundation.SectionType = 1 Then
+                CorrosionLoss /= BinaryResources.GetDouble(11)
+            End If
+
+            'UNIT CALCULATIONS
+            If CountryLookup.GeneralInfo().UnitSystem = 1 Then
+                ThLoss *= BinaryResources.GetDouble(86)
+            Else
+                ThLoss *= BinaryResources.GetDouble(85) * UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).Dx / UnitConversions.MaterialTable(0).Dx
+            End If
+
+            LaterCalcAnchor.AnchorCorrosionLoss(CalculatedPhase) = CorrosionLoss
+            LaterCalcAnchor.StructuralThicknessTotalCoating(CalculatedPhase) = ThLoss
+        End Sub
+
+        Public Sub CalculateCapacityDueToCorrosion(ByRef CalculatedPhase As Integer, ByRef CAnchor As CodeTables.HelicalAnchor, ByRef a_CSectionProcess As FormulaFormatting.FractionBuilder, ByRef LaterCalcAnchor As PileResultCopier.PileAnalysis)
+
+            Dim DsbL As Double = CAnchor.PipeThickness 'Not corroded section
+            Dim DL As Double = CAnchor.PipeDiameter 'Not corroded section
+            a_CSectionProcess.Add_SimpleText("CHECK THE CORROSION CAPACITY (Kn)")
+            DL -= LaterCalcAnchor.AnchorCorrosionLoss(CalculatedPhase) * BinaryResources.GetDouble(17)
+            a_CSectionProcess.Add_SimpleEqual("Dp,current", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.PipeDiameter, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
+            a_CSectionProcess.Add_TwoParameterSubtract("Tp,current", "Tp,current-2*AnchorCorrosionLoss", "Tp,current", "Dp-CorrosionLoss*2)", "Tp,current", "Tp,current-AnchorCorrosionLoss", Math.Round(DL, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish & TextDecoder.Decode("", 61791))
+
+            If CAnchor.SectionType = 1 Then
+                DsbL = DL / BinaryResources.GetDouble(11)
+            Else
+                DsbL -= LaterCalcAnchor.AnchorCorrosionLoss(CalculatedPhase)
+                a_CSectionProcess.Add_SimpleEqual("Tp,current'", "Dp-CorrosionLoss*2)", Math.Round(CAnchor.PipeThickness, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish)
+                a_CSectionProcess.Add_TwoParameterSubtract("Tp,current'", "Tp,current-2*AnchorCorrosionLoss", "Tp,current'", "Dp-CorrosionLoss*2)", "Tp,current'", "Tp,current-AnchorCorrosionLoss", Math.Round(DsbL, CountryLookup.Project3D.GeneralInfo.Alignment), CountryLookup.Project3D.GeneralInfo.Finish & TextDecoder.Decode("", 60227))
+            End If
+
+            If DsbL <= BinaryResources.GetDouble(8) Then
+                LaterCalcAnchor.PultSTR(CalculatedPhase) = BinaryResources.GetDouble(8)
+                LaterCalcAnchor.PallSTR(CalculatedPhase) = BinaryResources.GetDouble(8)
+                Exit Sub
+            End If
+
+            Dim WorkStructureReductionFactor As Double
+            Select Case CAnchor.SectionType
+                Case 1
+                    WorkStructureReductionFactor = (DL / CAnchor.PipeDiameter) ^ BinaryResources.GetDouble(11)
+                    a_CSectionProcess.Add_TwoParameterFractionExtended("W_studs,n=", "(Dp,current / Dp)^4", "Tp,current", "Tp,current-2*AnchorCorrosionLoss", "- 1.0mm", "Tp,current", "Dp-CorrosionLoss*2)", "- 1.0mm", Math.Round(WorkStructureReductionFactor), TextDecoder.Decode("", 63141))
+
+                Case 0
+                    WorkStructureReductionFactor = Math.Max(StrutFunctions.PipeA(DL, DsbL, BinaryResources.GetInt(17)), BinaryResources.GetDouble(8)) / CAnchor.CrossSectionArea
+                    a_CSectionProcess.Add_TwoParameterFractionExtended("W_studs,n=", "(Dp,current / Dp)^4", TextDecoder.Decode("", 61917), "Tp,current-2*AnchorCorrosionLoss", "", TextDecoder.Decode("", 61917), TextDecoder.Decode("", 62763), "", Math.Round(WorkStructureReductionFactor), TextDecoder.Decode("", 63141))
+
+                Case 2
+                    WorkStructureReductionFactor = Math.Max(DL ^ BinaryResources.GetDouble(11) - (DL - BinaryResources.GetDouble(11) * DsbL) ^ BinaryResources.GetDouble(11), BinaryResources.GetDouble(8)) / CAnchor.CrossSectionArea
+                    a_CSectionProcess.Add_TwoParameterFractionExtended("W_studs,n=", "(Dp,current / Dp)^4", TextDecoder.Decode("", 61917), "Tp,current-2*AnchorCorrosionLoss", "", TextDecoder.Decode("", 61917), TextDecoder.Decode("", 62763), "", Math.Round(WorkStructureReductionFactor), TextDecoder.Decode("", 63141))
+
+            End Select
+
+            Dim PultSTR0 As Double = LaterCalcAnchor.PultSTR(CalculatedPhase)
+            Dim PallSTR0 As Double = LaterCalcAnchor.PallSTR(CalculatedPhase)
+            LaterCalcAnchor.PultSTR(CalculatedPhase) *= WorkStructureReductionFactor
+            LaterCalcAnchor.PallSTR(CalculatedPhase) *= WorkStructureReductionFactor
+            a_CSectionProcess.Add_TwoParameterMultiply("Pult,n", "Pult,0", "W_studs,n=", "(Dp,current / Dp)^4", "Pult,n", "Tp,current", Math.Round(LaterCalcAnchor.PultSTR(CalculatedPhase), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.GeneralInfo().Material, Math.Round(WorkStructureReductionFactor, BinaryResources.GetInt(2)), Math.Round(PultSTR0, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material)
+            a_CSectionProcess.Add_TwoParameterMultiply("Pult,n", "W_studs,n", "W_studs,n=", "(Dp,current / Dp)^4", "Pult,n", "(Pall,0)", Math.Round(LaterCalcAnchor.PallSTR(CalculatedPhase), CountryLookup.Project3D.GeneralInfo.RoundingDigits), CountryLookup.GeneralInfo().Material & TextDecoder.Decode("", 63468), Math.Round(WorkStructureReductionFactor, BinaryResources.GetInt(2)), Math.Round(PultSTR0, CountryLookup.Project3D.GeneralInfo.RoundingDigits) & CountryLookup.GeneralInfo().Material)
+        End Sub
+
+        Public Function ThicknessLoss_ICC_AC358(ByRef ProtectionType As Integer, ByRef TimeTl As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2) As Double
+
+            Dim ThLoss As Double
+            Select Case ProtectionType
+                Case Is = 0
+                    ThLoss = BinaryResources.GetDouble(288) * Math.Pow(TimeTl, BinaryResources.GetDouble(58))
+                Case Is = 1
+                    ThLoss = BinaryResources.GetDouble(359) * Math.Pow(TimeTl, BinaryResources.GetDouble(155))
+                Case Is = 2
+                    ThLoss = BinaryResources.GetDouble(359) * Math.Pow(TimeTl - BinaryResources.GetDouble(487), BinaryResources.GetDouble(155))
+            End Select
+            'UNIT CALCULATIONS
+            ThLoss *= ConvertFactorThicknessLossToProperUnits(GeneralInfo)
+
+
+            Return ThLoss
+        End Function
+
+
+        Public Function TimeFrom_ThicknessLoss_ICC_AC358(ByRef ProtectionType As Integer, ByRef ThLoss As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2) As Double
+
+            Dim ThLoss_new As Double
+            ThLoss_new = ThLoss * (BinaryResources.GetDouble(9) / ConvertFactorThicknessLossToProperUnits(GeneralInfo))
+
+
+            Dim TimeTl As Double
+            Select Case ProtectionType
+                Case Is = 0
+                    TimeTl = (ThLoss_new / BinaryResources.GetDouble(288)) ^ BinaryResources.GetDouble(2747)
+                Case Is = 1
+                    TimeTl = (ThLoss_new / BinaryResources.GetDouble(359)) ^ BinaryResources.GetDouble(50)
+                Case Is = 2
+                    TimeTl = (ThLoss_new / BinaryResources.GetDouble(359)) ^ BinaryResources.GetDouble(50) + BinaryResources.GetDouble(487)
+            End Select
+            Return TimeTl
+        End Function
+
+
+        Public Function TimeFrom_ThicknessLossGalvanizing_AASHTO(ByRef ThLoss As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2) As Double
+
+            Dim ThLoss_new As Double
+
+
+            ThLoss_new = ThLoss * (BinaryResources.GetDouble(9) / ConvertFactorThicknessLossToProperUnits(GeneralInfo))
+            Dim TimeTl As Double
+            Dim a2_fixed As Double = BinaryResources.GetDouble(5)
+            If ThLoss_new <= a2_fixed Then
+                TimeTl = ThLoss_new / BinaryResources.GetDouble(286)
+            Else
+                TimeTl = BinaryResources.GetDouble(11) + (ThLoss_new - a2_fixed) / BinaryResources.GetDouble(1043)
+            End If
+            Return TimeTl
+        End Function
+        Public Function TimeFrom_ThicknessLossSteel_AASHTO(ByRef ThLoss As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2) As Double
+
+            Dim ThLoss_new As Double
+
+            ThLoss_new = ThLoss * (BinaryResources.GetDouble(9) / ConvertFactorThicknessLossToProperUnits(GeneralInfo))
+            Dim TimeTl As Double
+            TimeTl = ThLoss_new / BinaryResources.GetDouble(469)
+            Return TimeTl
+        End Function
+        Public Function ThicknessLoss_AASHTO_Galvanizing(ByRef TimeTl As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2) As Double
+            Dim ThLoss As Double
+            If TimeTl <= BinaryResources.GetDouble(11) Then
+                ThLoss = BinaryResources.GetDouble(286) * TimeTl
+            Else
+                ThLoss = BinaryResources.GetDouble(5)
+                ThLoss += BinaryResources.GetDouble(1043) * (TimeTl - BinaryResources.GetDouble(11))
+            End If
+            'UNIT CALCULATIONS
+            ThLoss *= ConvertFactorThicknessLossToProperUnits(GeneralInfo)
+            Return ThLoss
+        End Function
+        Public Function ThicknessLoss_AASHTO_BareSteel(ByRef TimeTl As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2) As Double
+            Dim ThLoss As Double
+            Dim ThLoss_mm As Double
+
+            ThLoss_mm = BinaryResources.GetDouble(95) * TimeTl
+            ThLoss = ThLoss_mm
+            'UNIT CALCULATIONS
+            ThLoss *= ConvertFactorThicknessLossToProperUnits(GeneralInfo)
+            Return ThLoss
+        End Function
+        Public Function ConvertFactorThicknessLossToProperUnits(ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2) As Double
+            ConvertFactorThicknessLossToProperUnits = BinaryResources.GetDouble(426) * UnitConversions.MaterialTable(0).Dx / UnitConversions.MaterialTable(GeneralInfo.UnitSystem - 1).Dx
+        End Function
+
+        Public Function ThicknessLoss_AS_2159_2009(ByRef ExposureClassf As Integer, ByRef TimeTl As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2) As Double
+            Dim EcorValue As Double
+
+            Select Case ExposureClassf
+                Case 0
+                    EcorValue = BinaryResources.GetDouble(241)
+                Case 1
+                    EcorValue = BinaryResources.GetDouble(456)
+                Case 2
+                    EcorValue = BinaryResources.GetDouble(1043)
+                Case 3
+                    EcorValue = BinaryResources.GetDouble(16)
+            End Select
+            Dim ThLoss As Double = EcorValue * Math.Max(TimeTl, BinaryResources.GetDouble(8)) * BinaryResources.GetDouble(16)
+
+            If GeneralInfo.UnitSystem <> BinaryResources.GetInt(3) Then
+                Dim nd As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(0), UnitConversions.MaterialTable(GeneralInfo.UnitSystem - 1))
+                ThLoss *= nd.Dx
+            End If
+
+            Return ThLoss
+        End Function
+
+
+        Public Function AdjustPlateSTR_ForCorrosionLoss(ByRef idcount As Integer, ByRef LaterCalcAnchor As PileResultCopier.PileAnalysis, ByRef CAnchor As CodeTables.HelixPlate) As Double
+            Dim AnchorPlateSTR_reducedFactor As Double = BinaryResources.GetDouble(9)
+            If LaterCalcAnchor.AnchorCorrosionLoss(idcount) > BinaryResources.GetDouble(8) Then
+                AnchorPlateSTR_reducedFactor = (CAnchor.HelixThickness - LaterCalcAnchor.AnchorCorrosionLoss(idcount)) / CAnchor.HelixThickness
+            End If
+            AnchorPlateSTR_reducedFactor = Math.Max(AnchorPlateSTR_reducedFactor, BinaryResources.GetDouble(8))
+            Return AnchorPlateSTR_reducedFactor
+        End Function
+
+        Public Function PerformLateralAnalysisOneStageBasic(ByRef WallSpecies As Integer, ByRef CalculatedPhase As Integer, ByRef CProject As SummaryTableBuilder.DesignSection, ByRef Tolerance As Double, ByRef IterationCount As Integer, ByVal ShowProgress As Boolean, ByRef CModel As CountryLookup.ProjectModel, ByVal IsSilent As Boolean) As Integer
+            Dim firstLoads As SummaryTableBuilder.LoadCalculator = Nothing
+            Dim secondLoads As SummaryTableBuilder.LoadCalculator = Nothing
+            Dim startIndex As Integer = 0
+            Return PerformLateralAnalysisOneStage(WallSpecies, CalculatedPhase, True, CProject, CProject.Anchors3(0).oen, CProject.Stages(WallSpecies).d, CProject.Anchors3(0).b, CProject.Anchors3(0).MyLoads, CProject.Anchors3(0).c, Tolerance, firstLoads, IterationCount, ShowProgress, secondLoads, CModel, IsSilent, startIndex)
+        End Function
+
+    End Class
+End Module

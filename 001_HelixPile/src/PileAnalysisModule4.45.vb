@@ -1,0 +1,295 @@
+Partial Module PileAnalysisModule4
+
+    Partial Public Class PileAnalyzer
+
+        Public Function PerformLateralAnalysisOneStage(ByRef istage As Integer,
+                                  ByRef analysisType As Integer,
+                              ByVal MakeMesh As Boolean,
+                       ByRef Sect As SummaryTableBuilder.DesignSection,
+                           ByRef Pile As CodeTables.PileModel,
+                           ByRef w As PileAnalysisModule3.PileAnalysisSettings,
+                           ByRef Pres As PileResultCopier.PileAnalysis,
+                         ByRef PileLoads As Loads.LoadGroup,
+                           ByRef Ponded As SummaryTableBuilder.LoadCalculator,
+                          ByRef SurcargeLoadOnWaterTable As Double,
+                           ByRef Dn As SummaryTableBuilder.LoadCalculator,
+                           ByRef NstageDownDrag As Integer,
+                           ByVal addSideConcurrentSpOnAxialSprings As Boolean,
+                           ByRef DownDrag As SummaryTableBuilder.LoadCalculator,
+                           ByRef Prj As CountryLookup.ProjectModel,
+                           ByVal RunAxial As Boolean,
+                           Optional ByRef pilenumber As Integer = 0) As Integer
+
+
+            Dim existcode As Integer
+            existcode = BinaryResources.GetInt(1)
+            Dim bor1 As BoringHelpers.Boring
+
+            Dim z As Double = Pile.CoordX
+            Dim grad = Pile.PileSurfaceIntersect(istage, Sect)
+            z = grad.X
+            bor1 = Sect.BoringAtX(z, istage, Prj.Sleeves)
+
+
+            Dim h = Pile.Index
+            If Not Pile.IsHelical() Then h = BinaryResources.GetInt(1)
+            FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 60225))
+            SetPileAxialPYspringsForOpenSees(istage, PileLoads, Sect, Pile, w, Pres, RunAxial)
+
+            If Not Dn Is Nothing And NstageDownDrag > BinaryResources.GetInt(1) Then
+                DownDragModule.DownDragLoadCalculator.AdjustShaftSpringsForDownDrag(Pres.StressPoints(istage), NstageDownDrag)
+            End If
+
+            Dim eq As New PileAnalysisModule2.PileModel
+
+            FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 62023))
+
+            eq.inputGeneral(w.Multipliers, analysisType)
+
+            Dim watelv As Double
+            Dim iwat As Integer
+            watelv = FlowBoundaryHelpers.Water_EL(istage, z, Sect, iwat)
+            FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 58113))
+            eq.addWaterTable(watelv, Sect.Water().Surcharge, Sect.ProjectInfo)
+
+            FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 58582))
+            With eq
+                For i = BinaryResources.GetInt(0) To bor1.Nlayers() Step BinaryResources.GetInt(0)
+                    Dim floor, ceiling As Single
+                    floor = bor1.EL(i)
+                    If i = bor1.Nlayers() Then
+                        ceiling = BinaryResources.GetFloat(62)
+                    Else
+                        ceiling = bor1.EL(i + BinaryResources.GetInt(0))
+                    End If
+                    .addSoilLayer(Prj.Sleeves(bor1.Layers(i).SoilIndex), floor, ceiling)
+                Next
+            End With
+
+            If Not w.Multipliers.IgnoreGeorgiadisCorrect Then
+                FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 63532))
+                eq.ImplementGeorgiadisCorrection(bor1.Layers(BinaryResources.GetInt(0)).EL)
+            End If
+
+            FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 57671))
+            eq.addPileProperties(CountryLookup.HelicalAnchors(h), Pile, Pres)
+
+            FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 60632))
+            eq.addPointLoads(PileLoads, istage)
+            eq.addPointDynamicLoads(PileLoads, istage)
+            eq.addPrestress(Pile.IsPrestressed(istage), Pile.Prestress(istage), Pile.Lfree)
+
+            FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 59410))
+            eq.addTrapezoidLoads(Ponded, istage)
+
+            If Not Dn Is Nothing AndAlso Not Dn.Segments Is Nothing Then
+                FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 57602))
+                eq.addTrapezoidLoads(Dn, istage)
+            End If
+
+            If Not DownDrag Is Nothing AndAlso Not DownDrag.Segments Is Nothing Then
+                FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 63165))
+                eq.addTrapezoidLoads(DownDrag, istage)
+            End If
+
+            Dim MidSlabMovement As Boolean = BinaryResources.GetInt(1) <> 0
+            If Pile.IsHelical() Then
+                If Pres.EmbedmentDepth(istage) < Pres.MinimumEmbedment(istage) Then MidSlabMovement = BinaryResources.GetInt(0) <> 0
+            End If
+
+
+            Dim axi As String
+            axi = UnitConversions.LineSeparator
+            If Sect.ModelType = BinaryResources.GetInt(1) Or Sect.DeepFNDanalysisMode > BinaryResources.GetInt(1) Then
+                FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 60080))
+                eq.ParseMeshsingle3D(Pres.StressPoints(istage), istage, Pres.FEMresults, Pres.NumberOfNodesInElement, MidSlabMovement)
+
+                FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 63123) & axi)
+                FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 60007) & axi & TextDecoder.Decode("", 63455))
+                FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 61744) & axi)
+                existcode = eq.Run3DFEMSinglePileAnalysis(Pile, Prj.GeneralInfo, Pres.StressPoints(istage), Pres.LateralResults(istage).LateralPoints, BinaryResources.GetInt(1))
+                If eq.PrimaryResults.AnalysisType = BinaryResources.GetInt(0) Then
+                    FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 63123) & axi)
+                    FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 60007) & axi & TextDecoder.Decode("", 63455))
+                    FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 61744) & axi)
+                    existcode = eq.Run3DFEMSinglePileAnalysis(Pile, Prj.GeneralInfo, Pres.StressPoints(istage), Pres.LateralResults2(istage).LateralPoints, BinaryResources.GetInt(0))
+                End If
+                Pres.LateralPYsprings = eq.getLateralPYsprings(Pile, SurcargeLoadOnWaterTable)
+            End If
+
+            Pres.SetCombinedStressPointResults()
+
+            If MakeMesh Then
+                FileUtilities.DefaultLog.WriteMSG(TextDecoder.Decode("", 63669))
+                Call CalculateStructuralCapacityWithCodesStressPoints(
+                    istage, Pile, Sect, CountryLookup.HelicalAnchors(), Pres.StressPoints(istage), w, Pres, PileLoads, BinaryResources.GetInt(0) <> 0, addSideConcurrentSpOnAxialSprings, Prj)
+            End If
+            Return existcode
+
+        End Function
+        Public Sub AnalyzePileCapComplete(ByRef Capi As FootingModule.Footing, ByRef P As SummaryTableBuilder.DesignSection,
+                ByRef istage As Integer, ByRef Soils As List(Of EarthPressure.SoilLayer2), ByRef Optimize As Boolean, ByRef stagesLoad As List(Of PileAnalysisModule3.PileAnalysisSettings), ByRef LoadFactors As CountryLookup.ProjectModel)
+            Dim nstages = P.GetNumberOfStages
+            Dim current_stage = P.GetNumberOfStages
+            Dim nPiles = Capi.Piles.Count - BinaryResources.GetInt(0)
+            If nPiles < BinaryResources.GetInt(1) And (If(Capi.TreatAsPileRaft, 1, 0) = BinaryResources.GetInt(1)) Then
+                MsgBox(TextDecoder.Decode("", 59370), CType(BinaryResources.GetInt(174), MsgBoxStyle))
+                Exit Sub
+            End If
+            Capi.RES.Reset(current_stage)
+            Dim FrictionAngle As Double = BinaryResources.GetDouble(16)
+            Dim TanDelta As Double = BinaryResources.GetDouble(1)
+            Dim TaperAngle As Double = BinaryResources.GetDouble(383)
+            Dim Pa As Double = BinaryResources.GetDouble(92)
+
+            Dim Px(nPiles + BinaryResources.GetInt(0) - 1), Py(nPiles + BinaryResources.GetInt(0) - 1), Pz(nPiles + BinaryResources.GetInt(0) - 1) As LoadAnalysis.LoadSeries
+
+            Call CalculatePXPYlateralInteractionFactors(Capi, Py, Pz, Px, nstages,
+                        Pa, FrictionAngle, TanDelta, TaperAngle, P)
+            Dim p_x(nPiles + BinaryResources.GetInt(0) - 1), p_y(nPiles + BinaryResources.GetInt(0) - 1) As LoadAnalysis.LoadSeries
+            Call CalculatePZaxialInteractiorFactors(Capi, p_x, p_y, nstages, P, Soils, LoadFactors)
+            Dim bvres As PileResultCopier.PYCurve
+            Dim P_Q As SoilStressUpdater.SettlementCalculator
+            Dim Qult As Double
+
+            P_Q = New SoilStressUpdater.SettlementCalculator(BinaryResources.GetDouble(11))
+
+            Dim Flag2D3D As Integer = BinaryResources.GetInt(1)
+            Dim LimitingZ3D As Double = BinaryResources.GetDouble(82)
+            Dim intMax As Boolean = BinaryResources.GetInt(0) <> 0
+            Dim Nstrips As Integer = BinaryResources.GetInt(1)
+            If Capi.TreatAsPileRaft Then
+                Try
+                    bvres = P_Q.SetPQresponse(Capi, BinaryResources.GetInt(1), Capi.CenterX, Capi.CenterY, Soils, Qult, LimitingZ3D,
+                    P, intMax, Nstrips, Flag2D3D, BinaryResources.GetInt(42))
+                    Dim zeroCapacity As Boolean = BinaryResources.GetInt(1) <> 0
+                    With bvres
+                        For i = BinaryResources.GetInt(1) To .Pressure.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                            If .Pressure(i) <> BinaryResources.GetDouble(8) Then zeroCapacity = BinaryResources.GetInt(0) <> 0
+                        Next
+                        If Not zeroCapacity Then
+                            ReDim .Pressure(BinaryResources.GetInt(2) - 1)
+                            ReDim .Displacement(BinaryResources.GetInt(2) - 1)
+                            .Pressure(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(426)
+                            .Displacement(BinaryResources.GetInt(3)) = BinaryResources.GetDouble(9)
+                        End If
+                    End With
+                Catch ex As Exception
+                End Try
+            End If
+
+
+            Dim stlists As New List(Of PileAnalysisModule3.PileAnalysisSettings)
+            Dim Piloadlist As New List(Of Loads.LoadGroup)
+            Dim BeamElementloadlist As New List(Of SummaryTableBuilder.LoadCalculator)
+            Dim sp = New List(Of CodeTables.PileModel)
+            Dim stResults As PileProfileModule.AnalysisProfile
+            For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                Capi.Piles(i).Element.Analysis.FEMresults.RedimStages(current_stage)
+                If Optimize Then
+                    stResults = PileProfileModule.AnalysisProfile.ReturnApplicableAnalysisProfile(Capi.Piles(i).Element.Pile.PileInstallMethod, PileProfileModule.PileAnalysisProfiles, P.ProjectInfo)
+                End If
+                If (If(Optimize, 1, 0) = BinaryResources.GetInt(1)) Or (stResults Is Nothing) Then
+                    stResults = New PileProfileModule.AnalysisProfile(P.ProjectInfo)
+                    stResults.Options = New PileAnalysisModule3.PileAnalysisSettings(P.ProjectInfo)
+                    stResults.MethodCodes.Add(Capi.Piles(i).Element.Pile.PileInstallMethod)
+                    P.Stages(BinaryResources.GetInt(1)).PileSettings.CopyTo(stResults.Options, P.ProjectInfo)
+                End If
+                stResults.Options.Multipliers.AnalysisType = BinaryResources.GetInt(1)
+                stResults.Options.Multipliers.HeadIsFixedForRotation = Capi.PilesAreFixed
+                stResults.Options.Multipliers.SetDefaultDX(P.ProjectInfo)
+                stResults.Options.PerformSettlementAnalysis = BinaryResources.GetInt(0) <> 0
+                Piloadlist.Add(New Loads.LoadGroup)
+                Piloadlist(i).AddLoad(nstages)
+                Piloadlist(i).CalculateAllLoadsAllStages(P, -1)
+                BeamElementloadlist.Add(New SummaryTableBuilder.LoadCalculator)
+                Dim Fy As New CodeTables.PileModel
+                Capi.Piles(i).Element.Pile.CopySupport(Capi.Piles(i).Element.Pile, Fy, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
+                For j = BinaryResources.GetInt(1) To Fy.Sections.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                    Fy.CoordZ = Capi.BaseElevation
+                Next
+                sp.Add(Fy)
+                stlists.Add(stResults.Options)
+                Capi.Piles(i).Element.Pile.Redim_InputDataNstages(nstages, BinaryResources.GetInt(0) <> 0)
+            Next
+            Dim bo1 As New PileAnalyzer
+            LateralAnalysisEnabled = BinaryResources.GetInt(1) <> 0
+            If Capi.Piles.Count > BinaryResources.GetInt(0) Then
+                For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                    Capi.Piles(i).Element.Pile.IsNotRedundant = BinaryResources.GetInt(0) <> 0
+                Next
+            End If
+            For i = BinaryResources.GetInt(1) To Capi.Piles.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                Dim Length1 = Capi.Piles(i).Element.nPlates()
+                Capi.Piles(i).Element.Analysis.Redim_ResultsNstages(nstages, BinaryResources.GetInt(1) <> 0, Length1)
+                For j = BinaryResources.GetInt(1) To nstages Step BinaryResources.GetInt(0)
+                    Capi.Piles(i).Element.Analysis.IsActive(j) = Capi.IsActive(j)
+                Next
+
+                Dim BH As BoringHelpers.Boring = P.BoringAtX(Capi.Piles(i).Element.X(), BinaryResources.GetInt(1), Soils)
+
+                Dim st = SetPileGroupHelicalAssumptionsListForFTpile(Capi.Piles(i), Capi, P, Optimize)
+
+                Call bo1.Analyze(LoadFactors, Soils, P, istage, Capi.Piles(i).Element.Pile, st, Capi.Piles(i).Element.Analysis, BH, Piloadlist(i), BeamElementloadlist(i),
+                                 BinaryResources.GetInt(0) <> 0, Px(i).Values, Py(i).Values, Pz(i).Values, p_y(i).Values, p_x(i).Values)
+
+                Capi.Piles(i).Element.Analysis.CriticalLateralPoint.Displacement = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.Analysis.CriticalLateralPoint.MomentValue = BinaryResources.GetDouble(8)
+                Capi.Piles(i).Element.Analysis.CriticalLateralPoint.ForceValue = BinaryResources.GetDouble(8)
+
+
+                ReDim Preserve Capi.Piles(i).Element.Analysis.LateralResults(nstages + BinaryResources.GetInt(0) - 1)
+                For j = BinaryResources.GetInt(1) To nstages Step BinaryResources.GetInt(0)
+                    Call Capi.Piles(i).Element.Analysis.Redim_LateralStageResults(Capi.Piles(i).Element.Analysis.LateralResults(j), st(j))
+                    Call Capi.Piles(i).Element.Analysis.Redim_LateralStageResults(Capi.Piles(i).Element.Analysis.LateralResults2(j), st(j))
+
+                Next
+
+            Next
+            LateralAnalysisEnabled = BinaryResources.GetInt(0) <> 0
+            Capi.PileSprings.Clear()
+            Capi.PileSpringGroups.Clear()
+            Capi.DeformModels.Clear()
+            Dim noOfBC As Integer
+            noOfBC = Capi.RestrainSlabSprings.Count - BinaryResources.GetInt(0)
+            For i = BinaryResources.GetInt(1) To noOfBC Step BinaryResources.GetInt(0)
+                ReDim Capi.RestrainSlabSprings(i).Rx(nstages + BinaryResources.GetInt(0) - 1)
+                ReDim Capi.RestrainSlabSprings(i).Ry(nstages + BinaryResources.GetInt(0) - 1)
+                ReDim Capi.RestrainSlabSprings(i).Rz(nstages + BinaryResources.GetInt(0) - 1)
+            Next i
+            SoilSpringSetup.MseCalculator.SetSideWallResultsForFooting(P, Capi, LoadFactors)
+            CalculateWaveAndFlowPressuresForAllStagesSingleFooting(P, Capi, Capi.RES, LoadFactors, BinaryResources.GetInt(0) <> 0)
+            If P.ModelType = 0 Then
+                SoilSpringSetup.MseCalculator.SetPileCapSideWallPressures(Capi, P, LoadFactors)
+            End If
+            Capi.FeSlabs.Clear()
+            Capi.ShellCoordinators.Clear()
+            For i = BinaryResources.GetInt(1) To nstages Step BinaryResources.GetInt(0)
+                Capi.PileSprings.Add(New DeformationPlotHelpers.DeformationPlot)
+                Capi.PileSpringGroups.Add(New List(Of DeformationPlotHelpers.DeformationPlot))
+                Capi.DeformModels.Add(New DeformationPlotHelpers.PileGraphicsData)
+
+                If Capi.IsActive(i) Then
+                    Dim st = SetPileGroupHelicalAssumptionsListForFTstage(i, Capi, P, Optimize)
+                    SetTrapLoadsForPileWavesGroupAnalysis(Capi, P, i, BeamElementloadlist)
+                    Select Case P.ModelType
+                        Case 0
+                            bo1.PerformPYAnalysisPilegroup(Capi, i, P.Stages(i).PileSettings.Multipliers.AnalysisType, BinaryResources.GetInt(1) <> 0, P, Capi.Piles, st, Piloadlist,
+                                    BeamElementloadlist, Px, p_x, p_y, Py, Pz, bvres, Soils, P_Q, LimitingZ3D, intMax, Nstrips, Flag2D3D, LoadFactors)
+                    End Select
+                End If
+            Next i
+            If P.ModelType = BinaryResources.GetInt(0) Then
+                bo1.PerformFEMAnalysisPilegroup(Capi, BinaryResources.GetInt(1), nstages, P.Stages(BinaryResources.GetInt(20)).PileSettings.Multipliers.AnalysisType, BinaryResources.GetInt(1) <> 0, P, Capi.Piles, Piloadlist, BeamElementloadlist, Px, p_x, p_y, Py, Pz, bvres, Soils, P_Q, LimitingZ3D, intMax, Nstrips, Flag2D3D)
+            End If
+            Call SetPileCombinedDXallStages(Capi.Piles)
+
+            SetCombinedMomentsAllStages(Capi.Piles)
+            CalculatePileCapsAndChecksAllStages(Capi, P, Optimize, BinaryResources.GetInt(0) <> 0, LoadFactors)
+            Call Set3DgraphCapResults(Capi)
+
+            Call SummarizeCriticalLateralPileResultsFooting(Capi)
+            Call SetCriticalSummaryResults(Capi.RES.CriticalSummary, Capi)
+        End Sub
+    End Class
+End Module

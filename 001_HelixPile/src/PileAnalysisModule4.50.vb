@@ -1,0 +1,382 @@
+Partial Friend Module PileAnalysisModule4
+    Partial Public Class PileAnalyzer
+
+        Public Sub PassPointLoadsToPileCapGroup(ByRef myFooting As FootingModule.Footing, ByRef iStage As Integer, ByRef MySlabs As PileSlabAnalysis.SlabPileModel, ByRef MyMultipler As Double)
+
+            Select Case myFooting.LoadType
+                Case 0
+                    ' pointload mult
+                    Dim Fx As Double = myFooting.ShearX(iStage) * MyMultipler
+                    Dim Fy As Double = myFooting.ShearY(iStage) * MyMultipler
+                    Dim Fz As Double = -myFooting.Pressures(iStage) * MyMultipler
+                    Dim Mx As Double = myFooting.MomentX(iStage) * MyMultipler
+                    Dim My As Double = myFooting.MomentY(iStage) * MyMultipler
+                    Dim Mz As Double = myFooting.Torsion(iStage) * MyMultipler
+
+                    MySlabs.Slab.addSlabPointLoad(Fx, Fy, Fz, My, Mx, Mz, 0, 0, False, 0)
+
+                Case 1
+                    Dim Mz As Double = 0.0
+                    For k As Integer = 0 To myFooting.MyLoads.Count - 1 Step 1
+                        Dim Fz As Double = -myFooting.MyLoads(k).ReturnCriticalLoadAxial(iStage)
+                        Dim Fy As Double = myFooting.MyLoads(k).ReturnCriticalLoadHorizontalyy(iStage)
+                        Dim Fx As Double = myFooting.MyLoads(k).ReturnCriticalLoadHorizontalxx(iStage)
+                        Dim Mx As Double = myFooting.MyLoads(k).MomentResults(iStage)
+                        Dim My As Double = myFooting.MyLoads(k).ExtraResultsH(iStage)
+
+                        ' Mult PointLoads
+                        MySlabs.Slab.addSlabPointLoad(Fx, Fy, Fz, My, Mx, Mz, myFooting.MyLoads(k).X, myFooting.MyLoads(k).Y, False, 0)
+                        'IMPORTANT additions for DYNAMIC
+                        'add the earthquake dynamic effect
+                        For s As Integer = 0 To myFooting.MyLoads(k).MyLoads.Count - 1
+                            If myFooting.MyLoads(k).MyLoads(s).isDynamicExcitation = True Then
+                                Fx = myFooting.MyLoads(k).MyLoads(s).FX(iStage)
+                                Fy = myFooting.MyLoads(k).MyLoads(s).FY(iStage)
+                                Fz = -myFooting.MyLoads(k).MyLoads(s).FZ(iStage)
+                                Mx = myFooting.MyLoads(k).MyLoads(s).Mx(iStage)
+                                My = myFooting.MyLoads(k).MyLoads(s).My(iStage)
+                                MySlabs.Slab.addSlabPointLoad(Fx, Fy, Fz, Mx, My, Mz, myFooting.MyLoads(k).X, myFooting.MyLoads(k).Y, myFooting.MyLoads(k).MyLoads(s).isDynamicExcitation, myFooting.MyLoads(k).MyLoads(s).excitationMultiplierId)
+                            End If
+                        Next
+                    Next
+
+                Case 2
+                    Dim Fx As Double = myFooting.ShearX(iStage)
+                    Dim Fy As Double = myFooting.ShearY(iStage)
+                    Dim Fz As Double = -myFooting.Pressures(iStage)
+                    Dim Mx As Double = myFooting.MomentX(iStage)
+                    Dim My As Double = myFooting.MomentY(iStage)
+                    Dim Mz As Double = myFooting.Torsion(iStage)
+                    MySlabs.Slab.addSlabPointLoad(Fx, Fy, Fz, Mx, My, Mz, 0, 0, False, 0)
+
+                    For k As Integer = 0 To myFooting.MyLoads.Count - 1 Step 1
+                        For s As Integer = 0 To myFooting.MyLoads(k).MyLoads.Count - 1 Step 1
+                            Fx = myFooting.MyLoads(k).MyLoads(s).FX(iStage)
+                            Fy = myFooting.MyLoads(k).MyLoads(s).FY(iStage)
+                            Fz = -myFooting.MyLoads(k).MyLoads(s).FZ(iStage)
+                            Mx = myFooting.MyLoads(k).MyLoads(s).Mx(iStage)
+                            My = myFooting.MyLoads(k).MyLoads(s).My(iStage)
+                            MySlabs.Slab.addSlabPointLoad(Fx, Fy, Fz, Mx, My, Mz, myFooting.MyLoads(k).X, myFooting.MyLoads(k).Y, myFooting.MyLoads(k).MyLoads(s).isDynamicExcitation, myFooting.MyLoads(k).MyLoads(s).excitationMultiplierId)
+                        Next
+                    Next
+
+
+            End Select
+        End Sub
+
+
+        Public Sub PassearthquakeLoadsToPileCapGroup(myFooting As FootingModule.Footing, ByRef Myslabs As Object, AdditionalSeismicMoment As Double, AdditionalSeismicHorizontalx As Double, AdditionalSeismichorizontaly As Double)
+
+            Myslabs.Slab.Load_slab_earthquake = True
+
+            Myslabs.Slab.slabADDEarthquakeFactor = AdditionalSeismicMoment
+            Myslabs.Slab.slabADDEarthquakeFactorX = AdditionalSeismicHorizontalx
+            Myslabs.Slab.slabADDEarthquakeFactorY = AdditionalSeismichorizontaly
+
+
+        End Sub
+
+        Public Sub Set3DgraphCapResults(ByRef myFooting As FootingModule.Footing)
+            For Each pile As FootingModule.FootingPile In myFooting.Piles
+                For i As Integer = 0 To pile.Element.Shaft.StressPoints.GetUpperBound(0)
+                    PileAnalysisModule2.PileModel.InterpolateStresspointfor3Dcapacities(70, pile.Element.Shaft.StressPoints(i))
+                Next
+            Next
+        End Sub
+
+        Public Sub PassSideWallSoilPointLoadsPileCapGroup(ByRef myfooting As FootingModule.Footing, ByRef iStage As Integer, ByRef mySlabs As Object)
+            Dim slabspringSW As New List(Of SlabPointLoad)
+            Dim iMaxStageSlab As Integer
+            iMaxStageSlab = Math.Min(iMaxStageSlab, myfooting.IsActive.GetUpperBound(0))
+
+            slabspringSW = SoilSpringSetup.MseCalculator.GenerateSoilSlabSpringAtRestPointLoadFooting(iMaxStageSlab, myfooting)
+            If Not slabspringSW Is Nothing AndAlso slabspringSW.Count <> 0 Then
+
+                mySlabs.Slab.Load_slab_earthquake.AddRange(slabspringSW)
+
+            End If
+        End Sub
+
+        Public Sub PassSideWallSoilspringsPileCapGroup(ByRef myfooting As FootingModule.Footing, ByRef iStage As Integer, ByRef listOfSoilSprings As List(Of EarthPressure.SoilLayer2), ByRef mySlabs As Object, ByRef IndexMonotonicSoilSpring As Integer)
+            Dim iMaxStageSlab As Integer
+            iMaxStageSlab = Math.Min(iMaxStageSlab, myfooting.IsActive.GetUpperBound(0))
+
+            Dim slabspringSW As New List(Of slabSpring)
+            slabspringSW = SoilSpringSetup.MseCalculator.GenerateSoilSlabSpringForFootingSideWalls(iMaxStageSlab, myfooting, listOfSoilSprings, IndexMonotonicSoilSpring)
+
+            If Not slabspringSW Is Nothing AndAlso slabspringSW.Count <> 0 Then
+                myfooting.SlabSprings.AddRange(slabspringSW)
+                mySlabs.Slab.slabsprings.AddRange(slabspringSW)
+            End If
+        End Sub
+
+        Public Sub PlaceAxialLoadFromMobilizedAxial(ByRef myFooting As FootingModule.Footing)
+            For Each pile As FootingModule.FootingPile In myFooting.Piles
+                PlaceAxialLoadFromMobilizedAxial(pile.Element.Shaft)
+            Next
+        End Sub
+
+        Public Sub PlaceAxialLoadFromMobilizedAxial(ByRef myPile As PileResultCopier.PileAnalysis)
+            Dim iEndStage As Integer = myPile.IsActive.GetUpperBound(0)
+
+            ReDim Preserve myPile.Fx(iEndStage)
+            ReDim Preserve myPile.Deflection(iEndStage)
+            For i As Integer = 0 To iEndStage
+                If myPile.StressPoints(i).PYpileRES(0).Paxial >= 0 Then
+                    myPile.Fx(i) = myPile.StressPoints(i).PYpileRES(0).Paxial
+                    myPile.Deflection(i) = 0.0
+                Else
+                    myPile.Fx(i) = 0.0
+                    myPile.Deflection(i) = myPile.StressPoints(i).PYpileRES(0).Paxial
+                End If
+            Next
+
+        End Sub
+
+        Public Function ReturnListOfValues(ByRef iNumberOfElements As Integer, ByRef myValue As Double) As List(Of Double)
+
+            Dim myList As New List(Of Double)
+            For i As Integer = 0 To iNumberOfElements
+                myList.Add(myValue)
+            Next
+
+
+            Return myList
+
+        End Function
+        Public Function GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(ByRef myFooting As FootingModule.Footing, ByRef iNumberOfStages As Integer, ByRef iPileID As Integer, ByRef dx As Double, ByRef dy As Double, ByRef DefaultDiameter As Double, ByRef Spacing As Double, ByRef SoilAnalysis As ProjectInfoHelper.ProjectInfo2, ByRef Angle As Double) As List(Of Double)
+            Dim pinteractionfactor As Double
+            Dim myList As New List(Of Double)
+            For iStage As Integer = 0 To iNumberOfStages
+                pinteractionfactor = GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(myFooting, iStage, iPileID, dx, dy, DefaultDiameter, Spacing, SoilAnalysis, Angle)
+                myList.Add(pinteractionfactor)
+            Next
+            Return myList
+        End Function
+
+        Public Function GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(ByRef myFooting As FootingModule.Footing, ByRef iStage As Integer, ByRef iPileID As Integer, ByRef dx As Double, ByRef dy As Double, ByRef DefaultDiameter As Double, ByRef Spacing As Double, ByRef SoilAnalysis As ProjectInfoHelper.ProjectInfo2, ByRef Angle As Double) As Double
+            Dim pinteractionfactor As Double
+
+            Dim iMaxiStage As Integer = iStage
+            iMaxiStage = Math.Min(iMaxiStage, myFooting.IsActive.GetUpperBound(0))
+            If Not myFooting.IsActive(iMaxiStage) Then
+                pinteractionfactor = 1
+            Else
+                Dim myInteraction As New FootingPileAnalysis.PileGroupLoadCalculator
+
+                pinteractionfactor = myInteraction.CalculateInteractionEffectBetweenPileAndPileList(myFooting.Piles(iPileID).Element.PileData, myFooting.Piles, iPileID, Angle, dx, dy, DefaultDiameter, Spacing, SoilAnalysis, CountryLookup.Project3D)
+            End If
+
+            Return pinteractionfactor
+        End Function
+
+
+        Public Sub AdjustPileCapXXYYinteractionForTrueAngle(ByRef myFooting As FootingModule.Footing, ByRef triggerPointingMoments As LoadAnalysis.LoadSeries(), ByRef triggerPointingMomentsXX As LoadAnalysis.LoadSeries(), ByRef triggerPointingMomentsYY As LoadAnalysis.LoadSeries())
+
+            Dim iMaxiStage As Integer = myFooting.IsActive.GetUpperBound(0)
+            Dim myAngle As Double()
+            Dim PileLoadFactor As Double()
+            ReDim myAngle(iMaxiStage)
+            ReDim PileLoadFactor(iMaxiStage)
+
+            For iStage As Integer = 0 To iMaxiStage
+                If myFooting.IsActive(iStage) Then
+                    Dim iLoadX As Double = myFooting.GetLoadX(iStage, False)
+                    Dim iLoadY As Double = myFooting.GetLoadY(iStage, False)
+                    PileLoadFactor(iStage) = Math.Sqrt(iLoadX ^ 2 + iLoadY ^ 2)
+
+                    If iLoadX = 0 And iLoadY = 0 Then
+                        iLoadX = 1
+                        PileLoadFactor(iStage) = 0
+                    End If
+                    myAngle(iStage) = GeometryHelpers.FindAnglefromX(iLoadX, iLoadY, 0.0, 0.0)
+
+
+                End If
+
+            Next
+
+            If Not triggerPointingMoments Is Nothing Then
+
+                For i As Integer = 0 To triggerPointingMoments.GetUpperBound(0)
+                    For iStage As Integer = 0 To triggerPointingMoments(i).Values.Count - 1
+                        If PileLoadFactor(iStage) > 0 Then
+                            Dim dx As Double = triggerPointingMoments(i).Values(iStage) * Math.Cos(myAngle(iStage))
+                            Dim dy As Double = triggerPointingMoments(i).Values(iStage) * Math.Sin(myAngle(iStage))
+                            triggerPointingMomentsXX(i).Values(iStage) = Math.Max(Math.Abs(dx), 25)
+                            triggerPointingMomentsYY(i).Values(iStage) = Math.Max(Math.Abs(dy), 25)
+                        End If
+                    Next
+                Next
+            End If
+
+
+        End Sub
+
+        Public Sub CalculatePileCapsAndChecksAllStages(ByRef myFooting As FootingModule.Footing, ByRef modelMessaging As SummaryTableBuilder.DesignSection, ByRef probabilisticAnalysis As Boolean, ProbabilisticORSLS As Boolean, ByRef smemberResultsLists As CountryLookup.ProjectModel)
+            Dim msectionCheck As New PileAnalyzer
+            Dim iNumberOfStages As Integer = modelMessaging.GetNumberOfStages()
+            For iSect As Integer = 1 To CountryLookup.NonHelicalSections().Count
+                If Not (CountryLookup.NonHelicalSections(iSect - 1).shape = Shapes3D_constants.Shape3D_ExternalCasing Or CountryLookup.NonHelicalSections(iSect - 1).shape = Shapes3D_constants.Shape3D_Empty) Then
+
+                    CountryLookup.NonHelicalSections(iSect - 1).CalculateSectionParameter(modelMessaging.ConcCodeIndex)
+                End If
+            Next
+
+            For i As Integer = 0 To myFooting.Piles.Count - 1
+                Dim MemberNodeLoads As New Loads.LoadGroup
+                Dim myPileHelicalAssumptionsList As List(Of PileAnalysisModule3.PileAnalysisSettings)
+
+                myPileHelicalAssumptionsList = SetPileGroupHelicalAssumptionsListForFTpile(myFooting.Piles(i), myFooting, modelMessaging, probabilisticAnalysis)
+
+                MemberNodeLoads.AddLoad(iNumberOfStages)
+                MemberNodeLoads.ResizeResults(modelMessaging)
+                For jstage As Integer = 0 To iNumberOfStages
+                    MemberNodeLoads.MyLoads(0).VAL(jstage).FZ = myFooting.Piles(i).Element.Shaft.StressPoints(jstage).PYpileRES(0).Paxial
+                    If MemberNodeLoads.MyLoads(0).FZ(jstage) >= 0 Then
+                        myFooting.Piles(i).Element.Shaft.Fx(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
+                        MemberNodeLoads.AxialPrimary(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
+                    Else
+                        myFooting.Piles(i).Element.Shaft.Fx(jstage) = 0.0
+                        myFooting.Piles(i).Element.Shaft.Deflection(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
+                        MemberNodeLoads.AxialSecondary(jstage) = MemberNodeLoads.MyLoads(0).FZ(jstage)
+                    End If
+                Next
+                If Not modelMessaging.Stages(0).SoilCode_Use Then MemberNodeLoads.CalculateAllLoadsAllStages(modelMessaging, -1)
+
+                For jstage As Integer = 0 To iNumberOfStages
+                    myFooting.Piles(i).Element.Shaft.Beta(jstage) = 0
+
+                    msectionCheck.CalculateStructuralCapacityWithCodesStressPoints(jstage, myFooting.Piles(i).Element.PileData, modelMessaging, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.Shaft.StressPoints(jstage), myPileHelicalAssumptionsList(jstage), myFooting.Piles(i).Element.Shaft, MemberNodeLoads, False, ProbabilisticORSLS, smemberResultsLists)
+
+                    If myFooting.Piles(i).Element.Shaft.UNFACTOREDCRACKINGCapacity(jstage) = 0.0 Then
+
+                        SetAxialStructuralCapacity(modelMessaging, myFooting.Piles(i).Element.PileData, myPileHelicalAssumptionsList(jstage), jstage, CountryLookup.HelicalAnchors(), myFooting.Piles(i).Element.Shaft.MyXML(jstage), myFooting.Piles(i).Element.Shaft, smemberResultsLists)
+                    End If
+
+                    myFooting.Piles(i).Element.Shaft.DetermineCriticalStructuralCheck(jstage)
+                Next
+
+                msectionCheck.CalculateRatiosAndPassLoads(MemberNodeLoads, myFooting.Piles(i).Element.Shaft.MyXML, modelMessaging, True, myFooting.Piles(i).Element.PileData, myFooting.Piles(i).Element.Shaft, myPileHelicalAssumptionsList, myFooting.Piles(i).Element.ShaftResults)
+                msectionCheck.SetStressRatios_PYresponseList(modelMessaging, myFooting.Piles(i).Element.Shaft, MemberNodeLoads)
+                myFooting.Piles(i).Element.Shaft.DetermineCriticalLoadsAndStages()
+            Next
+        End Sub
+
+        Public Function CalcShearCap(ByRef msection As Object, ByRef modelProjectSettings As ConcreteCodeDefaults.ConcreteCode, ByRef mysectionproperties As BeamLoadFunctions.BeamLoad, ByRef myConcreteShearCapacity_linear_strains As FormulaFormatting.FractionBuilder, ByRef ldisplayResults As Boolean, ByRef minputs As ProjectInfoHelper.ProjectInfo2, ByRef streampipe As Boolean, ByRef MyStressRatio As Double, ByRef Mystrain As Double, ByRef lcriticalSoils As Boolean, ByRef PileBuildingCasingExists As Boolean)
+            Dim analysisconcrete As New ShearDesign.ShearCalculator
+            Dim p As Integer = modelProjectSettings.Index
+            Dim mycg As Integer
+            If modelProjectSettings.IsACI Then
+                mycg = 3
+            ElseIf modelProjectSettings.IsEC2 Then
+                mycg = 0
+            End If
+            analysisconcrete.cg = mycg
+            analysisconcrete.p = p
+            Dim myelementrates As Double
+            Dim myuseGFRP As Boolean
+            Dim mylocHBS As Boolean
+            Dim msectionL As SectionModule.ConcreteSection
+            Dim myphimat As Double
+            msectionL = New SectionModule.ConcreteSection(0)
+            msectionL = msection.Section
+            If msectionL.HasSteelBeams = False And msectionL.UseGFRP Then PileBuildingCasingExists = True
+            msectionL.SetReinforcementLayerAreas()
+            myphimat = CodeSettings.CodeSetting.Return_PHI_MAT(lcriticalSoils, True)
+            If Not msectionL.HasExternalCasing Then
+                If msectionL.PrestressType = 0 Then
+                    msectionL.HasFlangeLayer = True
+                End If
+            End If
+
+            msectionL.SetReinforcementLayerAreas()
+            Return analysisconcrete.ConcreteSection_ShearCapacity(msectionL, modelProjectSettings, myConcreteShearCapacity_linear_strains, mysectionproperties, ldisplayResults, myuseGFRP, myelementrates, mylocHBS, minputs, True, myphimat, Mystrain, MyStressRatio)
+        End Function
+        Public Function CalcShearCapConcreteSection(ByRef msectionL As SectionModule.ConcreteSection, ByRef modelProjectSettings As ConcreteCodeDefaults.ConcreteCode, ByRef mysectionproperties As BeamLoadFunctions.BeamLoad, ByRef myConcreteShearCapacity_linear_strains As FormulaFormatting.FractionBuilder, ByRef ldisplayResults As Boolean, ByRef minputs As ProjectInfoHelper.ProjectInfo2, ByRef streampipe As Boolean, ByRef MyStressRatio As Double, ByRef Mystrain As Double, ByRef lcriticalSoils As Boolean, ByRef PileBuildingCasingExists As Boolean)
+            Dim analysisconcrete As New ShearDesign.ShearCalculator
+            Dim p As Integer = modelProjectSettings.Index
+            Dim mycg As Integer
+            If modelProjectSettings.IsACI Then
+                mycg = 3
+            ElseIf modelProjectSettings.IsEC2 Then
+                mycg = 0
+            End If
+            analysisconcrete.cg = mycg
+            analysisconcrete.p = p
+            If msectionL.HasSteelBeams = False And msectionL.UseGFRP Then PileBuildingCasingExists = True
+            msectionL.SetReinforcementLayerAreas()
+            Dim myelementrates As Double
+            Dim myuseGFRP As Boolean
+            Dim mylocHBS As Boolean
+            Dim myphimat As Double = CodeSettings.CodeSetting.Return_PHI_MAT(lcriticalSoils, True)
+
+            If Not msectionL.HasExternalCasing Then
+                If msectionL.PrestressType = 0 Then
+                    msectionL.HasFlangeLayer = True
+                End If
+            End If
+
+            msectionL.SetReinforcementLayerAreas()
+            Return analysisconcrete.ConcreteSection_ShearCapacity(msectionL, modelProjectSettings, myConcreteShearCapacity_linear_strains, mysectionproperties, ldisplayResults, myuseGFRP, myelementrates, mylocHBS, minputs, True, myphimat, Mystrain, MyStressRatio)
+        End Function
+
+        Public Sub SetPileCombinedDXallStages(ByRef pileList As List(Of FootingModule.FootingPile))
+            For Each pile As FootingModule.FootingPile In pileList
+                SetPileCombinedDXallStages(pile.Element.Shaft)
+            Next
+        End Sub
+        Public Sub SetPileCombinedDXallStages(ByRef myPile As PileResultCopier.PileAnalysis)
+            If Not myPile.StressPoints Is Nothing Then
+                For iStage As Integer = 0 To myPile.StressPoints.GetUpperBound(0)
+                    SetCombinedDX(myPile.StressPoints(iStage))
+                Next
+            End If
+        End Sub
+        Public Sub SetCombinedDX(ByRef mystageResults As PileResultCopier.StressPoint)
+            If Not mystageResults.PYpileRES Is Nothing Then
+                For iSoilResistanceNode As Integer = 0 To mystageResults.PYpileRES.GetUpperBound(0)
+                    mystageResults.PYpileRES(iSoilResistanceNode).CombinedDisplacement = Math.Sqrt(mystageResults.PYpileRES(iSoilResistanceNode).DY ^ 2 + mystageResults.PYpileRES(iSoilResistanceNode).DX ^ 2)
+                Next
+            End If
+        End Sub
+        Public Sub SetCombinedMomentsAllStages(ByRef pileList As List(Of FootingModule.FootingPile))
+            For Each pile As FootingModule.FootingPile In pileList
+                pile.Element.Shaft.SetCombinedStressPointResults()
+            Next
+
+        End Sub
+        Public Function GenerateAxialInteractionListForFootingPilesAllStages(ByRef myFooting As FootingModule.Footing, ByRef iNumberOfStages As Integer, ByRef SoilAnalysis As ProjectInfoHelper.ProjectInfo2, ByRef iPileId As Integer, ByRef Model As SummaryTableBuilder.DesignSection, ByRef listOfSoilsprings As List(Of EarthPressure.SoilLayer2), ByRef helicalSectionsType As CountryLookup.ProjectModel) As List(Of Double)
+
+
+            Dim pinteractionfactor As Double
+            Dim myList As New List(Of Double)
+            For iStage As Integer = 0 To iNumberOfStages
+                pinteractionfactor = 1.0
+                Select Case myFooting.VerticalGroupMode
+                    Case FootingVerticalGroupMode.LinearTransfer
+                        pinteractionfactor = GenerateAxialInteractionFactorForFootingPilesAtStage(myFooting, iStage, iPileId, SoilAnalysis, helicalSectionsType)
+                    Case FootingVerticalGroupMode.SimpleNumerical
+                        pinteractionfactor = myFooting.Piles(iPileId).PyGroup.AxialPileCapInteraction
+                    Case FootingVerticalGroupMode.PoulosApproximate
+                        pinteractionfactor = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(myFooting, iStage, iPileId, SoilAnalysis, Model, listOfSoilsprings, helicalSectionsType)
+                End Select
+
+                myList.Add(pinteractionfactor)
+            Next
+            Return myList
+        End Function
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStageBearing(ByRef myFooting As FootingModule.Footing, ByRef iStage As Integer, ByRef iPileId As Integer, ByRef SoilAnalysis As ProjectInfoHelper.ProjectInfo2, ByRef helicalSectionsType As CountryLookup.ProjectModel) As Double
+            Dim pinteractionfactor As Double
+            Dim iMaxiStage As Integer = Math.Min(myFooting.IsActive.GetUpperBound(0), iStage)
+            If Not myFooting.IsActive(iMaxiStage) Then
+                pinteractionfactor = 1
+            Else
+                pinteractionfactor = CalculateAxialInteractionEffectBetweenPileAndPileListBearing(myFooting.Piles(iPileId), myFooting.Piles, iPileId, SoilAnalysis, helicalSectionsType)
+            End If
+
+            Return pinteractionfactor
+        End Function
+
+    End Class
+End Module

@@ -1,0 +1,501 @@
+Partial Module PileAnalysisModule4
+
+    Partial Public Class PileAnalyzer
+
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListBearing(ByRef TargetPile As FootingPile,
+                                                                                ByRef Piles As List(Of FootingPile),
+                                                                                ByRef TargetPileIndex As Integer,
+                                                                                ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+                                                                                ByRef oP As CountryLookup.ProjectModel) As Double
+            Dim R As Double = 1.0
+            If Piles.Count <= 1 Then
+                Return R 'the single pile factor.... only a single pile is supplied
+            Else
+                For k = 0 To Piles.Count - 1
+                    If k <> TargetPileIndex Then
+                        Dim xr = CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(Piles(k), TargetPile, SoilDef, oP)
+                        R += -(1 - xr)
+                    End If
+                Next
+                R = Math.Max(R, 0.1)
+                Return R
+            End If
+        End Function
+
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStage(ByRef ActiveFooting As Footing, ByRef stage As Integer, ByRef PileIndex As Integer,
+                                                                             ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+                                                                             ByRef oP As CountryLookup.ProjectModel) As Double
+            Dim StageIndex As Integer = Math.Min(ActiveFooting.IsActive.GetUpperBound(0), stage)
+            If ActiveFooting.IsActive(StageIndex) = False Then
+                'the current pile is Inactive at current stage.
+                Return 1.0
+            Else
+                Return CalculateAxialInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.oen, ActiveFooting.Piles, PileIndex, SoilDef, oP)
+            End If
+
+        End Function
+
+
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(
+            ByRef ActiveFooting As Footing,
+            ByRef stage As Integer,
+            ByRef PileIndex As Integer,
+            ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+            ByRef Boring As SummaryTableBuilder.DesignSection,
+            ByRef Layers As List(Of EarthPressure.SoilLayer2),
+            ByRef oP As CountryLookup.ProjectModel) As Double
+            Dim StageIndex As Integer = Math.Min(ActiveFooting.IsActive.GetUpperBound(0), stage)
+            If ActiveFooting.IsActive(StageIndex) = False Then
+                'the current pile is Inactive at current stage.
+                Return 1.0
+            Else
+                Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(stage, ActiveFooting.Piles(PileIndex).Element.oen, ActiveFooting.Piles, PileIndex, SoilDef, Boring, Layers, oP)
+            End If
+
+        End Function
+
+
+        Public Function GenerateAxialInteractionFactorsForFootingPiles(ByRef FootingPiles As List(Of FootingPile),
+                                                                       ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+                                                                       ByRef oP As CountryLookup.ProjectModel) As List(Of Double)
+            Dim R As New List(Of Double)
+
+            For i = 0 To FootingPiles.Count - 1
+                R.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(FootingPiles(i).Element.oen, FootingPiles, i, SoilDef, oP))
+            Next
+
+            Return R
+        End Function
+
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileList(ByRef TargetPile As CodeTables.PileModel, ByRef Piles As List(Of FootingPile), ByRef TargetPileIndex As Integer,
+                                                                              ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+                                                                              ByRef oP As CountryLookup.ProjectModel) As Double
+            Dim R As Double = 1.0
+            If Piles.Count <= 1 Then
+                Return R 'the single pile factor.... only a single pile is supplied
+            Else
+                For k = 0 To Piles.Count - 1
+                    If k <> TargetPileIndex Then
+                        Dim xr = CalculateAxialInteractionEffectBetweenTwoPiles(Piles(k).Element.oen, TargetPile, SoilDef, oP)
+                        R += -(1 - xr)
+
+                    End If
+                Next
+                R = Math.Max(R, 0.1)
+                Return R
+            End If
+        End Function
+
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(
+            ByRef Stage As Integer,
+            ByRef RefPile As CodeTables.PileModel,
+            ByRef Piles As List(Of FootingPile),
+            ByRef TargetPileIndex As Integer,
+            ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+            ByRef Boring As SummaryTableBuilder.DesignSection,
+            ByRef Layers As List(Of EarthPressure.SoilLayer2),
+            ByRef oP As CountryLookup.ProjectModel) As Double
+            Dim R As Double = 1.0
+            If Piles.Count <= 1 Then
+                Return R 'the single pile factor.... only a single pile is supplied
+            Else
+                Dim op_ As New HelixPile.poulosDavis
+                Dim SurfacePoint As Point
+                Dim L_i, Kv, dj, Lj, s, sfig, sk, Esoil, SPower, i_CUR As Double
+                Dim E_piles As Double = 0.0
+                R = 0.0
+                For k = 0 To Piles.Count - 1
+                    If k <> TargetPileIndex Then
+                        L_i = Piles(k).Element.oen.Lfree + Piles(k).Element.oen.Lfix
+                        s = L_i / Piles(k).Element.oen.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
+                        Dim r_i = Math.Sqrt((RefPile.CoordX - Piles(k).Element.oen.CoordX) ^ 2 + (RefPile.CoordY - Piles(k).Element.oen.CoordY) ^ 2)
+                        sfig = r_i / Piles(k).Element.oen.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections)
+                        Lj = Math.Max(RefPile.CoordZ - SoilDef.Bottom, RefPile.Lfix + RefPile.Lfree)
+
+                        dj = RefPile.CoordX
+                        SurfacePoint = RefPile.PileSurfaceIntersect(Stage, Boring)
+                        dj = SurfacePoint.X
+
+                        Dim myboring As BoringHelpers.Boring = Boring.BoringAtX(dj, Stage, Layers)
+                        For i = 0 To myboring.Nlayers
+                            Kv = 0.0
+                            Dim lenT = RefPile.Lfree + RefPile.Lfix
+                            Dim xleft, xright As Single
+                            If i = myboring.Nlayers Then
+                                xright = myboring.EL(i)
+                                xleft = -99999.0F
+                            Else
+                                xright = myboring.EL(i)
+                                xleft = myboring.EL(i + 1)
+                            End If
+
+                            If xright <= RefPile.CoordZ And xleft >= RefPile.CoordZ - lenT Then
+                                Kv = (xright - xleft) / lenT
+                            ElseIf xright <= RefPile.CoordZ And xleft < RefPile.CoordZ - lenT Then
+                                Kv = (xright - (RefPile.CoordZ - lenT)) / lenT
+                            ElseIf xright > RefPile.CoordZ And xleft >= RefPile.CoordZ - lenT Then
+                                Kv = (RefPile.CoordZ - xleft) / lenT
+                            End If
+                            sk += Kv * Layers(myboring.Layers(i).iSoIl).PoissonRatio
+                            Esoil += Kv * Layers(myboring.Layers(i).iSoIl).ElasticModulus
+                            If xright >= RefPile.CoordZ - lenT And xleft < RefPile.CoordZ - lenT Then
+                                SPower = Layers(myboring.Layers(i).iSoIl).ElasticModulus
+                            End If
+                        Next
+
+                        If oP.GeneralInfo.UnitSystem = General_Geometry_Soil_TBM_Parameters.KN_M Or oP.GeneralInfo.UnitSystem = General_Geometry_Soil_TBM_Parameters.N_MM Or oP.GeneralInfo.UnitSystem = General_Geometry_Soil_TBM_Parameters.KN_CM Then
+                            i_CUR = 1.0 / (oP.GeneralInfo.Span ^ 2) 'One over (Ediometrikos metro * Power of Soil *)
+                        Else
+                            i_CUR = oP.GeneralInfo.Width
+                        End If
+
+                        If RefPile.IsHelical Then
+                            E_piles = i_CUR * CountryLookup.Steel(0).E / Esoil
+                        Else
+                            Select Case oP.NonHelicalSections(RefPile.Sections(0).NonHelicalIndex).policyUniteSectionInterpretedAs
+                                Case enumSectionInterpreter.Steel
+                                    E_piles = i_CUR * oP.Steel(0).E / Esoil
+                                Case enumSectionInterpreter.Concrete
+                                    E_piles = i_CUR * oP.Concrete(0).E / Esoil
+                                Case enumSectionInterpreter.BeamULS
+                                    E_piles = i_CUR * oP.StructuralMaterials(0).E / Esoil
+                            End Select
+                        End If
+
+                        R += op_.getInteraction(s, sfig, E_piles, Lj / (RefPile.Lfix + RefPile.Lfree), sk, SPower / Math.Max(1.0, Esoil))
+                    End If
+                Next
+                R += 1.0
+                R = 1.0 / R 'total interaction factor.
+                R = Math.Max(R, 0.85)
+
+                Return R
+            End If
+        End Function
+
+        Public Function CalculateAxialInteractionEffectBetweenTwoPiles(ByRef PileThis As CodeTables.PileModel, ByRef PileThat As CodeTables.PileModel, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+                                                                       ByRef oP As CountryLookup.ProjectModel) As Double
+            Dim Ai, An, x, du, dn As Double
+            Ai = PileThis.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
+            An = PileThat.GetDiameterBasic(0, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
+            x = GeometryHelpers.Area_InteresectionCircles(Ai, An, PileThis.CoordX, PileThis.CoordY, PileThat.CoordX, PileThat.CoordY)
+
+            If x = 0.0 Then
+                Return 1.0
+            End If
+
+            du = Math.PI / 4 * An ^ 2
+
+            dn = (du - x) / du
+            Return 2748 * Math.Log(dn) + 1
+        End Function
+
+        Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef PileThis As FootingPile, ByRef PileThat As FootingPile, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+                                                                                   ByRef oP As CountryLookup.ProjectModel) As Double
+            Dim i_ As Integer = 0 'set it at first layer always due to performance penalty...
+            If PileThis.Element.IsHelical = False Then i_ = PileThis.Element.oen.Sections.Count - 1
+            Dim Ai = PileThis.Element.oen.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
+            If Not PileThis.Element.IsHelical Then
+                If PileThis.Element.oen.UseBelledCaisson Then
+                    Ai = PileThis.Element.oen.BelledDiam
+                End If
+            End If
+            If PileThat.Element.IsHelical = False Then i_ = PileThat.Element.oen.Sections.Count - 1
+            Dim An = PileThat.Element.oen.GetDiameterBasic(i_, SoilDef, oP.ExtraSettings, oP.NonHelicalSections) * 4.0
+            If Not PileThat.Element.IsHelical Then
+                If PileThat.Element.oen.UseBelledCaisson Then
+                    An = PileThat.Element.oen.BelledDiam
+                End If
+            End If
+            Dim xa = PileThis.Element.oen.CoordX
+            Dim ya = PileThis.Element.oen.CoordY
+            If PileThis.Element.oen.Angle <> 198.0 Then 'check for pile angle in 3d view
+                Dim ll = -(PileThis.Element.oen.GetLength()) * Math.Cos(GeometryHelpers.ToRadians(PileThis.Element.oen.Angle))
+                xa += ll * Math.Cos(GeometryHelpers.ToRadians(PileThis.Element.oen.AnglePlan))
+                ya += ll * Math.Sin(GeometryHelpers.ToRadians(PileThis.Element.oen.AnglePlan))
+            End If
+
+            Dim yb As Double
+            Dim xb = PileThat.Element.oen.CoordX
+            yb = PileThat.Element.oen.CoordY
+            If PileThat.Element.oen.Angle <> 198.0 Then 'check for pile angle in 3d view
+                Dim ll = -(PileThat.Element.oen.GetLength()) * Math.Cos(GeometryHelpers.ToRadians(PileThat.Element.oen.Angle))
+                xb += ll * Math.Cos(GeometryHelpers.ToRadians(PileThat.Element.oen.AnglePlan))
+                yb += ll * Math.Sin(GeometryHelpers.ToRadians(PileThat.Element.oen.AnglePlan))
+            End If
+
+            Dim x = GeometryHelpers.Area_InteresectionCircles(Ai, An, xa, ya, xb, yb)
+
+            If x = 0.0 Then
+                Return 1.0
+            End If
+
+            Dim An_ = Math.PI / 4 * An ^ 2
+
+            Dim Ratio = (An_ - x) / An_
+            Return 2748 * Math.Log(Ratio) + 1
+        End Function
+
+        Public Function GenerateBearingInteractionListForFootingPilesAllStages(
+            ByRef ActiveFooting As Footing,
+            ByRef countXI As Integer,
+            ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+            ByRef ActiveBId As Integer,
+            ByRef Boring As SummaryTableBuilder.DesignSection,
+            ByRef Layers As List(Of EarthPressure.SoilLayer2),
+            ByRef oP As CountryLookup.ProjectModel) As List(Of Double)
+            Dim R As New List(Of Double)
+
+            For i = 0 To countXI
+                Dim Interaction As Double = 1.0
+                Select Case ActiveFooting.VerticalGroupMode
+                    Case FootingProperties.enumGroupMode.Lines_ConsiderPileBearing
+                        Interaction = GenerateAxialInteractionFactorForFootingPilesAtStageBearing(ActiveFooting, i, ActiveBId, SoilDef, oP)
+                    Case FootingProperties.enumGroupMode.NoConsideration
+                        Interaction = ActiveFooting.Piles(i).PyGroup.GroupFactor
+                    Case FootingProperties.enumGroupMode.Lines_ConsiderPilePOULOS
+                        Interaction = GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(ActiveFooting, i, ActiveBId, SoilDef, Boring, Layers, oP)
+                End Select
+                R.Add(Interaction)
+            Next
+
+            Return R
+
+        End Function
+
+        Public Function GenerateBearinglInteractionFactorForFootingPilesAtStage(
+            ByRef ActiveFooting As Footing,
+            ByRef stage As Integer,
+            ByRef PileIndex As Integer,
+            ByRef SoilDef As ProjectInfoHelper.ProjectInfo2) As Double
+            Dim StageIndex As Integer = Math.Min(ActiveFooting.IsActive.GetUpperBound(0), stage)
+            If ActiveFooting.IsActive(StageIndex) = False Then
+                'the current pile is Inactive at current stage.
+                Return 1.0
+            Else
+                Return CalculateBearingInteractionEffectBetweenPileAndPileList(ActiveFooting.Piles(PileIndex).Element.oen, ActiveFooting.Piles, PileIndex, SoilDef)
+            End If
+
+        End Function
+
+        Public Function CalculateBearingInteractionEffectBetweenPileAndPileList(ByRef TargetPile As CodeTables.PileModel, ByRef Piles As List(Of FootingPile), ByRef TargetPileIndex As Integer,
+                                                                                ByRef SoilDef As ProjectInfoHelper.ProjectInfo2) As Double
+            Dim R1 As Double = 1.0
+            If Piles.Count <= 1 Then
+                Return R1 'the single pile factor.... only a single pile is supplied
+            Else
+                For k = 0 To Piles.Count - 1
+                    If k <> TargetPileIndex Then
+                        Dim xr = CalculateBearingInteractionEffectBetweenTwoPiles(Piles(k).Element.oen, TargetPile, SoilDef)
+                        R1 += -(1 - xr)
+
+                    End If
+                Next
+                R1 = Math.Max(R1, 0.1)
+                Return R1
+            End If
+        End Function
+
+        Public Function CalculateBearingInteractionEffectBetweenTwoPiles(ByRef PileThis As CodeTables.PileModel, ByRef PileThat As CodeTables.PileModel, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2) As Double
+            Dim Ai, An, x, du, dn As Double
+            Ai = PileThis.GetBearingDiameterBasic(0, SoilDef) * 4.0
+            An = PileThat.GetBearingDiameterBasic(0, SoilDef) * 4.0
+            x = GeometryHelpers.Area_InteresectionCircles(Ai, An, PileThis.CoordX, PileThis.CoordY, PileThat.CoordX, PileThat.CoordY)
+
+            If x = 0.0 Then
+                Return 1.0
+            End If
+
+            du = Math.PI / 4 * An ^ 2
+
+            dn = (du - x) / du
+            Return 2748 * Math.Log(dn) + 1
+        End Function
+
+        Public Sub SetCriticalSummaryResults(ByRef Critical As DeformationPlotHelpers.AxialCapacityTotals, ByRef FootingResults As List(Of DeformationPlotHelpers.DeformationPlot))
+            Critical = New DeformationPlotHelpers.AxialCapacityTotals
+            For Each Footing In FootingResults
+                Critical.Dmax = Math.Max(Critical.Dmax, Footing.Dmax)
+                Critical.Dxmax = Math.Max(Critical.Dxmax, Footing.Dxmax)
+                Critical.MinDx = Math.Min(Critical.MinDx, Footing.DxMin)
+                Critical.Dymax = Math.Max(Critical.Dymax, Footing.Dymax)
+                Critical.MinDy = Math.Min(Critical.MinDy, Footing.DyMin)
+                Critical.MinDz = Math.Max(Critical.MinDz, Footing.AgMax)
+                Critical.MaxDz = Math.Min(Critical.MaxDz, Footing.AgMin)
+
+
+                Critical.MaxRz = Math.Max(Critical.MaxRz, Footing.AoMax)
+                Critical.MinRz = Math.Min(Critical.MinRz, Footing.AoMin)
+                Critical.MaxMomentX = Math.Max(Critical.MaxMomentX, Footing.ApMax)
+                Critical.MinMomentX = Math.Min(Critical.MinMomentX, Footing.ApMin)
+
+
+                Critical.MaxReaction = Math.Max(Critical.MaxReaction, Footing.MaxMomentX)
+                Critical.MinReaction = Math.Min(Critical.MinReaction, Footing.MinMomentX)
+                Critical.MaxRx = Math.Max(Critical.MaxRx, Footing.MaxMomentY)
+                Critical.MinRx = Math.Min(Critical.MinRx, Footing.MinMomentY)
+
+                Critical.MaxStress = Math.Max(Critical.MaxStress, Footing.ArMax)
+                Critical.MinStress = Math.Min(Critical.MinStress, Footing.ArMin)
+                Critical.MaxStrain = Math.Max(Critical.MaxStrain, Footing.AsMax)
+                Critical.MinStrain = Math.Min(Critical.MinStrain, Footing.AsMin)
+
+                Critical.MaxPressure = Math.Max(Critical.MaxPressure, Footing.AkMax)
+                Critical.MinPressure = Math.Min(Critical.MinPressure, Footing.AkMin)
+            Next
+
+
+        End Sub
+        Public Sub SetCriticalSummaryResults(ByRef Critical As DeformationPlotHelpers.AxialCapacityTotals, ByRef f2D As Footing)
+            'Foundation slab results
+            Critical = New DeformationPlotHelpers.AxialCapacityTotals
+            For Each r1 In f2D.ShellCoordinators
+                Critical.Dmax = Math.Max(Critical.Dmax, r1.Dmax)
+                Critical.Dxmax = Math.Max(Critical.Dxmax, r1.Dxmax)
+                Critical.MinDx = Math.Min(Critical.MinDx, r1.Dxmin)
+                Critical.Dymax = Math.Max(Critical.Dymax, r1.Dymax)
+                Critical.MinDy = Math.Min(Critical.MinDy, r1.Dymin)
+                Critical.MinDz = Math.Max(Critical.MinDz, r1.Dzmax)
+                Critical.MaxDz = Math.Min(Critical.MaxDz, r1.Dzmin)
+
+
+                Critical.MaxRz = Math.Max(Critical.MaxRz, r1.m11max)
+                Critical.MinRz = Math.Min(Critical.MinRz, r1.m11min)
+                Critical.MaxMomentX = Math.Max(Critical.MaxMomentX, r1.m22max)
+                Critical.MinMomentX = Math.Min(Critical.MinMomentX, r1.m22min)
+
+
+                Critical.MaxReaction = Math.Max(Critical.MaxReaction, r1.s11max)
+                Critical.MinReaction = Math.Min(Critical.MinReaction, r1.s11min)
+                Critical.MaxRx = Math.Max(Critical.MaxRx, r1.s22max)
+                Critical.MinRx = Math.Min(Critical.MinRx, r1.s22min)
+
+                Critical.MaxStress = Math.Max(Critical.MaxStress, r1.q1max)
+                Critical.MinStress = Math.Min(Critical.MinStress, r1.q1min)
+                Critical.MaxStrain = Math.Max(Critical.MaxStrain, r1.q2max)
+                Critical.MinStrain = Math.Min(Critical.MinStrain, r1.q2min)
+            Next
+
+        End Sub
+
+        Public Sub SetCriticalSummaryResults(ByRef Critical As DeformationPlotHelpers.AxialCapacityTotals, ByRef Footing As FeModelImporter)
+            'Foundation slab results
+            Critical = New DeformationPlotHelpers.AxialCapacityTotals
+            Dim r1 = Footing.ShellResults
+            Critical.Dmax = Math.Max(Critical.Dmax, r1.Dmax)
+            Critical.Dxmax = Math.Max(Critical.Dxmax, r1.Dxmax)
+            Critical.MinDx = Math.Min(Critical.MinDx, r1.Dxmin)
+            Critical.Dymax = Math.Max(Critical.Dymax, r1.Dymax)
+            Critical.MinDy = Math.Min(Critical.MinDy, r1.Dymin)
+            Critical.MinDz = Math.Max(Critical.MinDz, r1.Dzmax)
+            Critical.MaxDz = Math.Min(Critical.MaxDz, r1.Dzmin)
+
+
+            Critical.MaxRz = Math.Max(Critical.MaxRz, r1.m11max)
+            Critical.MinRz = Math.Min(Critical.MinRz, r1.m11min)
+            Critical.MaxMomentX = Math.Max(Critical.MaxMomentX, r1.m22max)
+            Critical.MinMomentX = Math.Min(Critical.MinMomentX, r1.m22min)
+
+
+            Critical.MaxReaction = Math.Max(Critical.MaxReaction, r1.s11max)
+            Critical.MinReaction = Math.Min(Critical.MinReaction, r1.s11min)
+            Critical.MaxRx = Math.Max(Critical.MaxRx, r1.s22max)
+            Critical.MinRx = Math.Min(Critical.MinRx, r1.s22min)
+
+            Critical.MaxStress = Math.Max(Critical.MaxStress, r1.q1max)
+            Critical.MinStress = Math.Min(Critical.MinStress, r1.q1min)
+            Critical.MaxStrain = Math.Max(Critical.MaxStrain, r1.q2max)
+            Critical.MinStrain = Math.Min(Critical.MinStrain, r1.q2min)
+
+        End Sub
+
+        Public Shared Function GetPileCapCriticalSummary(ByRef PileCaps As List(Of Footing)) As DeformationPlotHelpers.AxialCapacityTotals
+            Dim R As DeformationPlotHelpers.AxialCapacityTotals = New DeformationPlotHelpers.AxialCapacityTotals
+            For Each Footing In PileCaps
+                Dim F = Footing.RES.Summary
+                R.Dmax = Math.Max(R.Dmax, F.Dmax)
+                R.Dxmax = Math.Max(R.Dxmax, F.Dxmax)
+                R.MinDx = Math.Min(R.MinDx, F.MinDx)
+                R.Dymax = Math.Max(R.Dymax, F.Dymax)
+                R.MinDy = Math.Min(R.MinDy, F.MinDy)
+                R.MinDz = Math.Max(R.MinDz, F.MinDz)
+                R.MaxDz = Math.Min(R.MaxDz, F.MaxDz)
+
+
+                R.MaxRz = Math.Max(R.MaxRz, F.MaxRz)
+                R.MinRz = Math.Min(R.MinRz, F.MinRz)
+                R.MaxMomentX = Math.Max(R.MaxMomentX, F.MaxMomentX)
+                R.MinMomentX = Math.Min(R.MinMomentX, F.MinMomentX)
+
+
+                R.MaxReaction = Math.Max(R.MaxReaction, F.MaxReaction)
+                R.MinReaction = Math.Min(R.MinReaction, F.MinReaction)
+                R.MaxRx = Math.Max(R.MaxRx, F.MaxRx)
+                R.MinRx = Math.Min(R.MinRx, F.MinRx)
+
+                R.MaxStress = Math.Max(R.MaxStress, F.MaxStress)
+                R.MinStress = Math.Min(R.MinStress, F.MinStress)
+                R.MaxStrain = Math.Max(R.MaxStrain, F.MaxStrain)
+                R.MinStrain = Math.Min(R.MinStrain, F.MinStrain)
+            Next
+
+            Return R
+
+        End Function
+
+        Public Sub SummarizeCriticalLateralPileResultsFooting(ByRef Footing As Footing)
+            For Each Pile In Footing.Piles
+                Try
+
+                    Pile.Element.Analysis.UpdateAlllateralReported(Nothing, False) 'This additionally works with pullout condition but actually the values are not the same....
+                Catch ex As Exception
+                End Try
+
+            Next
+
+
+        End Sub
+
+        Public Sub SetFreeLengthForInternalPilesAuto(ByRef Stage As Integer, ByRef ActiveFooting As Footing, ByRef Boring As SummaryTableBuilder.DesignSection, ByRef Layers As List(Of EarthPressure.SoilLayer2), ByRef Series As LoadAnalysis.LoadSeries(), ByRef Dates As CountryLookup.ProjectModel)
+            Dim boolPointsOf As New List(Of Boolean)
+            Dim d, d1, ilo As Double, arr As New List(Of Double)
+            Dim oilopro As New SoilCodeDefaults.SoilCodeSet
+            SoilCodeDefaults.Reset_SoilCode(oilopro)
+            Dim il As Integer = -1
+            For Each Pile In ActiveFooting.Piles
+                d1 = Pile.Element.oen.GetDiameterBasic(0, Dates.GeneralInfo, Dates.ExtraSettings, Dates.NonHelicalSections) * 0.2
+                boolPointsOf.Add(ActiveFooting.PointIsWithinOffset(Pile.Element.X, Pile.Element.Y, d1))
+                il += 1
+                arr.Add(Math.Min(ActiveFooting.ClosestPileDistance(il), 1.2 * d1))
+            Next
+            For il = 0 To boolPointsOf.Count - 1
+                If boolPointsOf(il) Then
+                    Dim SoilAtTip As New EarthPressure.SoilLayer2(False)
+                    With ActiveFooting.Piles(il)
+                        Dim TipElevation = .GetPileTipElevation()
+                        SoilAtTip = UnitConversions.SoilAt_XYZ(Stage, .Element.X, TipElevation, Boring, Dates.Borings(Boring.BoringIndex), Layers, oilopro, True, Boring.UseCustomLineMode, False, False, Dates)
+                        ilo = arr(il) * 1.02 / Math.Tan(Math.PI / 4 - SoilAtTip.FrictionAngle / 2.0)
+                        If .Element.oen.IsHelical() Then
+                            ilo = Math.Max(ilo, CountryLookup.HelicalAnchors(.Element.oen.Index).Return_MinFixedLength())
+                        End If
+
+                        Dim PileLength = .Element.oen.GetLength()
+                        ilo = Math.Min(ilo, PileLength)
+                        .Element.oen.Lfix = ilo
+                        .Element.oen.Lfree = PileLength - ilo
+                        Series(il).Values(Stage) = 1.0
+                    End With
+                Else
+                    Dim OuterPile = ActiveFooting.Piles(il)
+                    Dim v = OuterPile.Element.oen.GetLength
+                    d = Math.Min(d, v)
+                    OuterPile.Element.oen.Lfix = v - 0.005
+                    OuterPile.Element.oen.Lfree = 0.005
+                End If
+            Next
+        End Sub
+
+
+    End Class
+
+End Module

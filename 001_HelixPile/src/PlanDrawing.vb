@@ -1,0 +1,354 @@
+Imports System.Drawing.Drawing2D
+
+Partial Module PlanDrawing
+
+    Public ShowFirstOverlay As Boolean = False, ShowSecondOverlay As Boolean = False
+
+
+    Partial Public Class PlanRenderer
+
+
+        Public Shared now As Boolean
+        Public Shared ShowLabels As Boolean = False
+        Public Shared ShowStruts As Boolean = False
+        Public Shared ShowDimensions As Boolean = True
+
+
+        Public Shared Sub Draw_ProjectPlan(ByRef gra As Graphics, ByVal drvalue As Integer, ByRef walls As List(Of WallModel.WallPerimeter), ByRef sections() As SummaryTableBuilder.DesignSection, ByRef footings As List(Of FootingModule.Footing), ByRef tanks As List(Of BuildingModel.Building), ByRef uniL As ProjectInfoHelper.ProjectInfo2, ByRef PL As GraphDrawing2.GraphSettings, ByRef bevre1 As Integer, ByRef Bevre2 As Integer, ByRef bevre3 As Integer, ByRef Bevre4 As Integer, ByRef Xmax As Double, ByRef Ymax As Double, ByRef zoom As Double, ByVal IncludeImages As Boolean, ByVal IncludeStructs As Boolean, ByRef SelCount As Integer, ByRef ScaleZoomEandE As Boolean, ByRef SelectedWallsforStructView As Boolean(), ByRef AllTrianglesNotNeeded As Boolean, ByRef DrawSupportZones As Boolean, ByRef DrawSoilLayers3D As Boolean, ByRef DtmConts As ContourState.ContourModel, ByRef prj As CountryLookup.ProjectModel, ByRef DDoffX As Integer, ByRef DDoffY As Integer, ByVal DrawObjectsFlagNow As Boolean, ByVal MyDrawingFlag As Boolean)
+
+
+            If prj.MapRef.MapSourceType = ColorCodings.InternetImage Then
+                prj.MapRef.DrawImageWithGeoref(gra, bevre3, Bevre4, PL, DDoffX, DDoffY, prj.GeneralInfo)
+            End If
+            PlanImages.PlanImage.DrawImages(PlanImages.PlanImageList, gra, PL, 150, bevre3, Bevre4)
+            Dim kladaPen As New Pen(Color.Red)
+            Dim ft As New Font("Arial", 15)
+            Dim LowestContinuumLevel As Double
+            Dim yysComputedNow, yysBefore As Double
+            Dim ft2 As New Font("Arial", 25)
+            Dim ft3 As New Font("Arial", 30)
+            Dim continuumLevel As Double
+            Dim i As Integer
+
+            yysBefore = PL.XScale
+            LowestContinuumLevel = CountryLookup.ProjectModel.Return_3D_LowestLevel(drvalue, prj.Walers, SelCount, prj)
+            PlanRenderer2.Plan_Scales(PL, Xmax, Ymax, zoom, Bevre2, bevre1)
+            yysComputedNow = PL.XScale
+            If DrawObjectsFlagNow And MyDrawingFlag = False Then
+                If yysComputedNow <> yysBefore Then
+                    prj.Codes = prj.GenerateListOfExtrudedStructuresWithinViewLimits(PL)
+                    prj.VisibleStruts = prj.GenerateListOfStruts3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
+                End If
+            End If
+            continuumLevel = uniL.Span * zoom
+            If MyDrawingFlag Then
+                Try
+                    prj.VisibleUtilityItems = prj.GenerateUtilityNetworksVisibleItems(drvalue, PL, prj.ItemLineGroups)
+                Catch ex As Exception
+                End Try
+            End If
+
+
+            Try
+                If MyDrawingFlag Then prj.VisibleSubwayLines = prj.GenerateSubwayLinesNetworkVisibleItems(drvalue, PL, prj.SubwayLines)
+                If prj.SubwayLines.Count > 0 Then
+                    Dim drwpen As New Pen(Color.Blue, 1)
+                    Dim agp As Integer
+                    drwpen.DashStyle = DashStyle.Solid
+
+                    If DrawObjectsFlagNow Then
+                        For Each agp In prj.VisibleSubwayLines
+                            Dim drwPEn0 As New Pen(prj.SubwayLines(agp).MyColor, 1)
+                            prj.SubwayLines(agp).Draw(gra, PL, drwPEn0, -1, bevre3, Bevre4)
+                        Next agp
+                    Else
+                        For agp = 0 To prj.SubwayLines.Count - 1
+                            Dim drwPEn0 As New Pen(prj.SubwayLines(agp).MyColor, 1)
+                            prj.SubwayLines(agp).Draw(gra, PL, drwPEn0, -1, bevre3, Bevre4)
+                        Next agp
+                    End If
+                End If
+            Catch ex As Exception
+            End Try
+            Try
+                If prj.DamageProfiles.Count > 0 Then
+                    If MyDrawingFlag Then prj.VisibleDamageProfiles = prj.GenerateSubwayLinesNetworkVisibleItems(drvalue, PL, prj.DamageProfiles)
+                    If DrawObjectsFlagNow Then
+                        For Each agp In prj.VisibleDamageProfiles
+                            Dim drwThick As Integer = 3
+                            If prj.DamageProfiles(agp).DiameterDX > 8 Then drwThick = Math.Max(drwThick, prj.DamageProfiles(agp).DiameterDX * uniL.Span)
+                            Dim drwPEn As New Pen(prj.DamageProfiles(agp).MyColor, CSng(drwThick))
+                            drwPEn.DashStyle = DashStyle.Solid
+                            prj.DamageProfiles(agp).Draw(gra, PL, drwPEn, -1, bevre3, Bevre4)
+                        Next agp
+                    Else
+                        For agp = 0 To prj.DamageProfiles.Count - 1
+                            Dim drwThick As Integer = 3
+                            If prj.DamageProfiles(agp).DiameterDX > 8 Then drwThick = Math.Max(drwThick, prj.DamageProfiles(agp).DiameterDX * uniL.Span)
+                            Dim drwPEn As New Pen(prj.DamageProfiles(agp).MyColor, CSng(drwThick))
+                            drwPEn.DashStyle = DashStyle.Solid
+                            prj.DamageProfiles(agp).Draw(gra, PL, drwPEn, -1, bevre3, Bevre4)
+                        Next agp
+                    End If
+
+                End If
+            Catch ex As Exception
+            End Try
+
+            Try
+                DrawElevationDTM(gra, PL, bevre3, Bevre4, prj)
+            Catch ex As Exception
+            End Try
+
+
+            Try
+                If AllTrianglesNotNeeded = False Then DrawPlan_3Dsurfaces(drvalue, gra, prj.Nodes, prj.Connectors, prj.Perimeters, prj.TopoSurfaces, bevre3, Bevre4, PL, uniL, zoom)
+            Catch ex As Exception
+            End Try
+            Try
+                DrawSoilZones3D(drvalue, gra, PL, bevre3, Bevre4, prj)
+            Catch ex As Exception
+            End Try
+            Try
+                DrawPlan_3DSlabs(gra, drvalue, prj.DesignSectionLinks, prj.Nodes, prj.Connectors, prj.Perimeters, prj.TopoSurfaces, bevre3, Bevre4, PL, uniL, zoom, prj)
+            Catch ex As Exception
+            End Try
+            Try
+                DrawBasementWallsPlan(prj.BasementWalls, gra, drvalue, PL, bevre3, Bevre4, True)
+            Catch ex As Exception
+            End Try
+            Try
+                If ShowDimensions Then
+                    For i = 1 To prj.Perimeters.Count - 1
+                        PlanRenderer2.DrawPlan_Perimeter3D(gra, prj.Perimeters(i), prj.Nodes, prj.Connectors, PL, uniL, bevre3, Bevre4, zoom, Color.Red, 8)
+                    Next i
+                End If
+            Catch ex As Exception
+            End Try
+            If MyDrawingFlag Then
+                prj.Flags = prj.GenerateListOfWallPerimetersViewLimits(drvalue, PL)
+            End If
+            Try
+                If DrawObjectsFlagNow Then
+                    For Each i In prj.Flags
+                        Dim curWallPerimeter As WallModel.WallPerimeter = prj.WallPerimeters(i)
+
+                        If curWallPerimeter.IsActiveGeneral(drvalue) Then
+                            Dim curWallSect As Integer = curWallPerimeter.W_Index
+                            curWallSect = Math.Min(curWallSect, sections(curWallPerimeter.DS_Index).GetNumberOfWalls)
+                            curWallPerimeter.Draw(gra, sections(curWallPerimeter.DS_Index).GetWallSection(curWallSect, prj), prj.Nodes, prj.Connectors, PL, uniL, bevre1, Bevre2, bevre3, Bevre4, Xmax, Ymax, zoom, continuumLevel, AllTrianglesNotNeeded, prj, drvalue)
+                        End If
+                    Next i
+                Else
+                    For i = 0 To walls.Count - 1
+                        If walls(i).IsActiveGeneral(drvalue) Then
+                            Dim curWallSect As Integer = walls(i).W_Index
+                            curWallSect = Math.Min(curWallSect, sections(walls(i).DS_Index).GetNumberOfWalls)
+                            walls(i).Draw(gra, sections(walls(i).DS_Index).GetWallSection(curWallSect, prj), prj.Nodes, prj.Connectors, PL, uniL, bevre1, Bevre2, bevre3, Bevre4, Xmax, Ymax, zoom, continuumLevel, AllTrianglesNotNeeded, prj, drvalue)
+                        End If
+                    Next i
+                End If
+            Catch ex As Exception
+            End Try
+
+            If MyDrawingFlag Then
+                prj.VisibleStruts = prj.GenerateListOfStruts3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
+            End If
+            Try
+                DrawPlan_3DStruts(gra, drvalue, prj.Struts, prj.Nodes, PL, uniL, bevre1, Bevre2, bevre3, Bevre4, zoom, continuumLevel, prj.Walers, prj.WallPerimeters, prj.Perimeters, prj.Connectors, ScaleZoomEandE, LowestContinuumLevel, SelectedWallsforStructView, AllTrianglesNotNeeded, DrawSupportZones, DrawSoilLayers3D, prj, DrawObjectsFlagNow)
+            Catch ex As Exception
+            End Try
+            If MyDrawingFlag Then
+                prj.StructureIndices = prj.GenerateListOfWaleSegments3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
+            End If
+
+            Try
+
+                Dim ThisPageHasConnections As Boolean
+                If UnitConversions.ShowHingeSymbols Then ThisPageHasConnections = True
+                DrawPlan_Wales(gra, drvalue, prj.Walers, prj.DesignLoads, walls, sections, prj.Nodes, PL, uniL, bevre1, Bevre2, bevre3, Bevre4, zoom, continuumLevel, prj.Connectors, ScaleZoomEandE, LowestContinuumLevel, AllTrianglesNotNeeded, ThisPageHasConnections, DrawSoilLayers3D, prj, DrawObjectsFlagNow)
+
+            Catch ex As Exception
+            End Try
+            If now Then
+                Try
+                    DrawPlan_WalerGenWiz(gra, prj, PL, bevre3, Bevre4)
+                Catch ex As Exception
+                End Try
+            End If
+
+            If MyDrawingFlag Then
+                prj.VisibleConnections = prj.GenerateListOfSteelConnection3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
+            End If
+            Try
+                DrawPlan_ConnectionsWalerToWaler(gra, drvalue, prj.Ledgers, prj.Walers, PL, bevre3, Bevre4, ScaleZoomEandE, LowestContinuumLevel, AllTrianglesNotNeeded, prj.AllSectionsReset, prj, DrawObjectsFlagNow)
+            Catch ex As Exception
+            End Try
+            Try
+                DrawPlan_ConnectionsBasePlateWelds(gra, drvalue, prj.Ledgers, prj.Walers, PL, bevre3, Bevre4, ScaleZoomEandE, LowestContinuumLevel, AllTrianglesNotNeeded, prj, DrawObjectsFlagNow)
+            Catch ex As Exception
+            End Try
+            If MyDrawingFlag Then
+                prj.VisibleAnchors = prj.GenerateListOfAnchors3DwithinViewLimits(drvalue, PL, LowestContinuumLevel)
+            End If
+            Try
+                DrawPlan_3DAnchors(gra, drvalue, prj.Anchors, prj.Slots, sections, walls, prj.Walers, prj.Nodes, drvalue, bevre3, Bevre4, PL, uniL, prj.Connectors, SelectedWallsforStructView, ScaleZoomEandE, LowestContinuumLevel, prj, DrawObjectsFlagNow)
+            Catch ex As Exception
+            End Try
+            If MyDrawingFlag Then
+                prj.VisibleSupportGroups = prj.GenerateSupportElementGroupsVisible(PL, prj.Excavations, drvalue)
+            End If
+            Try
+                If DrawObjectsFlagNow Then
+                    DrawSupportElementGroups(gra, prj, drvalue, PL, bevre3, Bevre4, SelectedWallsforStructView, prj.VisibleSupportGroups)
+                Else
+                    DrawSupportElementGroups(gra, prj, drvalue, PL, bevre3, Bevre4, SelectedWallsforStructView, Nothing)
+                End If
+            Catch ex As Exception
+            End Try
+
+
+            Try
+                If prj.UniformSurcharges Is Nothing Then GoTo KZouKZ
+                For i = 0 To prj.UniformSurcharges.Count - 1
+                    UniformSurchargeTools.UniformSurcharge_DrawPlan(gra, prj.UniformSurcharges(i), drvalue, PL, bevre3, Bevre4, Xmax, Ymax, 8, uniL)
+                Next i
+            Catch ex As Exception
+            End Try
+KZouKZ:
+
+
+            Try
+                For i = 0 To footings.Count - 1
+                    Dim curFtX As Double = footings(i).CenterX
+                    Dim curFtY As Double = footings(i).CenterY
+
+
+                    If curFtX >= PL.Xmin And curFtX <= PL.Xmax Then
+                        If curFtY <= PL.Ymax And curFtY >= PL.Ymin Then
+                            footings(i).DrawPlan(gra, Color.LightGray, drvalue, PL, bevre3, Bevre4, zoom, IncludeImages, IncludeStructs, uniL, False, 0, prj.DesignSections(0), 0, False, False, False, 0, False, False)
+                        End If
+                    End If
+                Next
+            Catch ex As Exception
+            End Try
+
+
+            Try
+                For i = 0 To tanks.Count - 1
+                    Try
+                        tanks(i).DrawPlan(gra, drvalue, PL, bevre3, Bevre4, zoom, uniL, IncludeStructs, Xmax, Ymax, prj)
+                    Catch ex As Exception
+                    End Try
+                Next i
+            Catch ex As Exception
+            End Try
+
+
+            LoadCalculator.Pointloads_DrawPlan(drvalue, prj.PointLoads, gra, PL, bevre3, Bevre4, Xmax, Ymax, 8, uniL)
+
+
+            Try
+                LoadCalculator.DrawPlan_Vehicles(gra, prj.Vehicles, drvalue, PL, bevre3, Bevre4, Xmax, Ymax, uniL)
+            Catch ex As Exception
+            End Try
+
+            Dim mydtm As ObbeNiaMark2.Dtm.sDtmLite
+            Dim MyColorGrad As HelixPile.ColorGradient
+            Dim bevre5, bevre6, r505 As Double
+            Dim r57, bevre7 As Integer
+            If Not DtmConts Is Nothing Then
+                If DtmConts.IsVisible Then
+                    mydtm = DtmConts.GetDtm(False)
+                    If mydtm IsNot Nothing Then
+                        MyColorGrad = New ColorGradient With {
+                        .MinColor = Color.FromArgb(45, 0, 45, 255),
+                        .MaxColor = Color.FromArgb(45, 255, 255, 0),
+                        .ContourColor = Color.Brown,
+                        .PerimeterColor = Color.Gray,
+                        .ValueStep = DtmConts.ValueStep
+                                    }
+                        With DtmConts
+                            MyColorGrad.MinValue = .MinValue
+                            MyColorGrad.MaxValue = .MaxValue
+                        End With
+                        For bevre7 = 0 To mydtm.triangleList.Count - 1
+                            ContourState.ContourModel.DrawTriangle(gra, PL, mydtm, bevre7, MyColorGrad, False, True, True, bevre3, Bevre4)
+                        Next bevre7
+
+                        bevre5 = bevre3 + 54
+                        bevre6 = Bevre4 + 54
+                        r505 = 288
+                        r57 = 16
+                        DtmConts.DrawGradientBarPixel(gra, 44, MyColorGrad, r505, r57, bevre5, bevre6)
+                    End If
+
+                    DtmConts.DrawPTpoint(gra, ft2, bevre3, Bevre4, PL)
+                End If
+            End If
+            If UnitConversions.MemberFlags(70) Or Settlements.GlobalSettlementSettings.IsEnabled Then
+                If DrawObjectsFlagNow Then
+                    If MyDrawingFlag Then Settlements.ScaleOffsets.VisiblePoints = prj.GenerateSettlementPTSvisible(drvalue, PL, Settlements.ScaleOffsets)
+                End If
+            End If
+            If UnitConversions.MemberFlags(70) Then Settlements.ScaleOffsets.DrawSettlementPointPlan_DV(gra, PL, bevre3, Bevre4, drvalue, True, DrawObjectsFlagNow)
+            If Settlements.GlobalSettlementSettings.IsEnabled Then Settlements.ScaleOffsets.DrawSettlementPointPlan_DXY_Arrows(gra, PL, bevre3, Bevre4, drvalue, True, DrawObjectsFlagNow)
+            Select Case ResultModels.OwnerResult.SharedCounter
+                Case Is = ColorCodings.Displacements_V
+                    SettlementDrawingModule.PointDrawer.DrawSettlements_Coloring(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, True)
+                Case Is = ColorCodings.AxialStrains
+                    SettlementDrawingModule.PointDrawer.DrawAxialStrains_Coloring(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, True)
+                Case Is = ColorCodings.ShearStrainsV
+                    SettlementDrawingModule.PointDrawer.DrawShearStrainsV_Coloring(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, True)
+                Case Is = ColorCodings.ShearStrainsH
+                    SettlementDrawingModule.PointDrawer.DrawShearStrainsH_Coloring(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, True)
+                Case Is = ColorCodings.ShearStrainsC
+                    SettlementDrawingModule.PointDrawer.DrawShearStrainsC_Coloring(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, True)
+                Case Is = ColorCodings.DamageScores
+                    SettlementDrawingModule.PointDrawer.DamageScorePoints_Coloring(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, prj.GeneralInfo, True)
+            End Select
+            If ResultModels.OwnerResult.IsEnabled Then
+                SettlementDrawingModule.PointDrawer.DrawSettlementPointsDXY_Arrow(prj.SettlementPoints, drvalue, gra, PL, bevre3, Bevre4, True)
+            End If
+            If PL.XScale > 130 Then PlanRenderer2.DrawNodes3D(prj.Nodes, gra, PL, bevre3, Bevre4)
+            If MyDrawingFlag Then
+                prj.VisibleBorings = prj.GenerateBoringsVisible(PL, prj.Borings)
+            End If
+            If DrawObjectsFlagNow Then
+                BoringHelpers.Boring.DrawPlanBorings(prj.Borings, gra, PL, bevre3, Bevre4, False, UnitConversions.CutoffDepth, prj.GeneralInfo, prj.VisibleBorings)
+            Else
+                BoringHelpers.Boring.DrawPlanBorings(prj.Borings, gra, PL, bevre3, Bevre4, False, UnitConversions.CutoffDepth, prj.GeneralInfo)
+            End If
+            For Each lp In prj.Pipes
+                Dim GRXL As New Pen(Color.Orange)
+                GRXL.DashStyle = DashStyle.Dash
+                Try
+                    lp.DrawPlan(GRXL, gra, PL, bevre3, Bevre4)
+                Catch ex As Exception
+                End Try
+            Next
+            If UnitConversions.IsCalibrated Then DrawPlan_WalerDimensions(drvalue, gra, PL, prj.Walers, bevre3, Bevre4, ScaleZoomEandE, SelCount, SelectedWallsforStructView, prj, DrawObjectsFlagNow)
+            If prj.AllSectionsReset Then
+                Try
+                    DrawPlan_Results(drvalue, gra, prj.Walers, PL, uniL, bevre3, Bevre4, SelectedWallsforStructView, ScaleZoomEandE, SelCount, prj, DrawObjectsFlagNow)
+                Catch ex As Exception
+                End Try
+            End If
+            Try
+                If UnitConversions.HasChanges Then
+                    GraphDrawing2.DrawGraphAxesGR(gra, Bevre2, bevre1, bevre3, Bevre4, PL, ft2, ft2)
+                End If
+            Catch ex As Exception
+
+            End Try
+
+
+        End Sub
+
+
+
+
+    End Class
+
+
+End Module

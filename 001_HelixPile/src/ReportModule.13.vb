@@ -1,0 +1,201 @@
+Partial Module ReportModule
+    Partial Public Class ReportBuilder
+
+        Public Shared Function GenerateFinConfgig(ByRef FinFig As PileFinModule.PileFinConfiguration, ByRef LP As ProjectInfoHelper.ProjectInfo2) As DevExpress.XtraReports.UI.XtraReport
+            Dim _doc As New ReportBuilder2
+            Try
+                _doc.addText(0, "개발 제원:" & FinFig.NAME, BodyFont)
+                _doc.addText(0, "깊이:" & Math.Round(FinFig.WebThickness, LP.Alignment) & LP.Finish, BodyFont)
+                _doc.addText(0, "개발 블록수:" & FinFig.NPLATES, BodyFont)
+                If FinFig.PROFILE_TYPE = PROFILE_TYPES.ROUND Then
+                    _doc.addText(0, "단면형태 : 원형," & " 사이즈: D=" & Math.Round(FinFig.Diameter, LP.Alignment) & LP.Finish & ",L=" & Math.Round(FinFig.Length, LP.Alignment) & LP.Finish, BodyFont)
+                Else
+                    Dim mtable As String(,) = FinFig.GenerateUserPTtable(LP)
+                    If mtable IsNot Nothing Then
+                        Dim widths(mtable.GetUpperBound(0)) As Integer
+                        GeometryHelpers.ArraySetVal(widths, 88)
+                        _doc.addTable(0, widths, mtable, DevExpress.XtraPrinting.BorderSide.All, UnitConversions.LabelFont, 1, True)
+                    End If
+                End If
+                Return _doc.getReport
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Function
+
+        Public Shared Sub AddDetaileSectionEnvelopeToReport(ByRef _doc As ReportBuilder2, ByRef Env As SectionAnalysis.SectionState, Optional Title As String = "")
+            Dim CORR3 As New correlationControl.CorrelationValuePicker
+
+            CORR3.GraphControl.GraphPane.Border.IsVisible = False
+            CORR3.GraphControl.GraphPane.Border.IsVisible = False
+
+
+            CORR3.Width = 350 * 8.03
+            CORR3.Height = 65
+
+            CORR3.GraphTitle = " "
+            If Title <> "" Then
+                CORR3.GraphTitle = Title
+            End If
+            CORR3.XAxisTitle = "반경[" & GeneralInfo.Packaging & ",-]"
+            CORR3.YAxisTitle = "전단[" & GeneralInfo.Material & ",-]"
+
+            Dim CC23 As New correlationControl.GraphCurve("CURVE", Color.Black, Env.Strains, Env.Capacities)
+            CORR3.addCurve(CC23)
+
+            Dim T1 As Image = CORR3.GraphControl.GetImage
+
+
+            Dim b3 As New Bitmap(340, 65)
+            Dim g3 As Graphics = Graphics.FromImage(b3)
+            g3.Clear(Color.White)
+            g3.DrawImage(T1, 0, 0)
+            _doc.addImage(0, b3)
+        End Sub
+
+        Public Shared Function Helicals(ByVal _fin As CodeTables.HelicalAnchor) As DevExpress.XtraReports.UI.XtraReport
+            Dim _doc As New ReportBuilder2
+            Try
+                Dim psize As Integer = 0
+
+                _doc.addSpace(4)
+                SelectConfigTextByIndex(349)
+                SelectConfigTextByIndex(1537)
+
+                Dim W1 As Integer() = {45, 37, 37, 37, 37, 37, 37, 37, 37, 37, 37, 37, 37, 37, 37, 37}
+                Dim cell0(15, psize + 2) As String
+                cell0(0, 0) = "블록번호"
+                cell0(1, 0) = "항복강도"
+                cell0(2, 0) = "Fu"
+                cell0(3, 0) = "외경"
+                cell0(4, 0) = "두께/D"
+                cell0(5, 0) = "단면적"
+                cell0(6, 0) = "단면2차모멘트"
+                cell0(7, 0) = "단면계수"
+                cell0(8, 0) = "소성계수"
+                cell0(9, 0) = "뒤틀림상수"
+                cell0(10, 0) = "회전반경"
+                cell0(11, 0) = "Ty"
+                cell0(12, 0) = "Tp"
+                cell0(13, 0) = "샤프트마찰"
+                cell0(14, 0) = "말단"
+                cell0(15, 0) = "헬릭스개수"
+
+                cell0(0, 1) = "재질"
+                cell0(1, 1) = "Fy[" & GeneralInfo.Solvent & "]"
+                cell0(2, 1) = "Fu[" & GeneralInfo.Solvent & "]"
+                cell0(3, 1) = "D[" & GeneralInfo.Finish & "]"
+                cell0(4, 1) = "t[" & GeneralInfo.Finish & "]"
+                cell0(5, 1) = "A[" & GeneralInfo.Texture & "]"
+                cell0(6, 1) = "I[" & GeneralInfo.Primer & "]"
+                cell0(7, 1) = "S[" & GeneralInfo.Pattern & "]"
+                cell0(8, 1) = "Z[" & GeneralInfo.Pattern & "]"
+                cell0(9, 1) = "J[" & GeneralInfo.Primer & "]"
+                cell0(10, 1) = "r[" & GeneralInfo.Finish & "]"
+                cell0(11, 1) = "Ty[" & GeneralInfo.Packaging & "]"
+                cell0(12, 1) = "Tp[" & GeneralInfo.Packaging & "]"
+                cell0(13, 1) = "Qs[" & GeneralInfo.Material & "]"
+                cell0(14, 1) = "Qp[" & GeneralInfo.Material & "]"
+                cell0(15, 1) = "Nhelix"
+                For i = 0 To psize
+                    cell0(0, i + 2) = _fin.Name
+                    cell0(1, i + 2) = Math.Round(_fin.YieldStrength, 2).ToString
+                    cell0(2, i + 2) = Math.Round(_fin.UltimateStrength, 2).ToString
+                    cell0(3, i + 2) = Math.Round(_fin.PipeDiameter, 2).ToString
+                    cell0(4, i + 2) = Math.Round(_fin.PipeThickness, 2).ToString
+                    If _fin.SectionType = eSectionType.Tap Then
+                        cell0(4, i + 2) = "Tapered"
+                    End If
+                    cell0(5, i + 2) = Math.Round(_fin.CrossSectionArea, 2).ToString
+                    cell0(6, i + 2) = Math.Round(_fin.MomentOfInertia, 2).ToString
+                    cell0(7, i + 2) = Math.Round(_fin.SectionModulusX, 2).ToString
+                    cell0(8, i + 2) = Math.Round(_fin.PlasticModulusX, 1).ToString
+                    cell0(9, i + 2) = Math.Round(_fin.TorsionalConstant, 1).ToString
+                    cell0(10, i + 2) = Math.Round(_fin.RadiusOfGyration, 2).ToString
+                    cell0(11, i + 2) = Math.Round(_fin.YieldTorque, 2).ToString
+                    cell0(12, i + 2) = Math.Round(_fin.Tplastic, 2).ToString
+                    cell0(13, i + 2) = Math.Round(_fin.ShaftCapacity, 1).ToString
+                    cell0(14, i + 2) = Math.Round(_fin.TipCapacity, 1).ToString
+                    If _fin.HasMechanicalConnection Then
+                        cell0(14, i + 2) = Math.Round(Math.Min(_fin.TipCapacity, _fin.QyMechanical), 1).ToString
+                    End If
+                    cell0(15, i + 2) = Math.Round(CDec(_fin.Nhelix), 1).ToString
+                Next
+                _doc.addTable(0, "헬리컬 파일 제원", W1, cell0, DevExpress.XtraPrinting.BorderSide.All, TableFont, 2, True)
+                W1 = New Integer() {290, 290, 290, 290, 290}
+                Dim hts As Integer
+                For i = 0 To psize
+
+                    If _fin.UseDifferentPlates Then
+
+                        _doc.addLine(0, "[" & _fin.Name & "]블록상세", BodyFont)
+                        hts = _fin.Helices.GetUpperBound(0)
+                    Else
+                        'all plates are the same...
+                        hts = 0
+                        _doc.addLine(0, "[" & _fin.Name & "]개발블록[" & _fin.Nhelix & "개]간격", BodyFont)
+                    End If
+                    Dim cell1(4, 2 + hts) As String
+                    cell1(0, 0) = "블록번호"
+                    cell1(1, 0) = "외경"
+                    cell1(2, 0) = "배치"
+                    cell1(3, 0) = "앞면적"
+                    cell1(4, 0) = "총설치비"
+                    cell1(0, 1) = "개수"
+                    cell1(1, 1) = "D[" & GeneralInfo.Finish & "]"
+                    cell1(2, 1) = "S[" & GeneralInfo.Panel & "]"
+                    cell1(3, 1) = "Ahelix[" & GeneralInfo.Panel & "c" & "]"
+                    cell1(4, 1) = "Qs[" & GeneralInfo.Material & "]"
+                    For j = 0 To hts
+                        cell1(0, j + 2) = j + 1
+                        cell1(1, j + 2) = Math.Round(_fin.Helices(j).Dh, 2).ToString
+                        cell1(2, j + 2) = Math.Round(_fin.Helices(j).S, 2).ToString
+                        cell1(3, j + 2) = Math.Round(_fin.Helices(j).AhelixEffective, 3).ToString
+                        cell1(4, j + 2) = Math.Round(_fin.Helices(j).Qs, 1).ToString
+                    Next
+                    _doc.addTable(0, W1, cell1, DevExpress.XtraPrinting.BorderSide.All, TableFont, 2, True)
+                    _doc.addLine(0, "자유장 설명", BodyFont)
+                    _doc.addLine(0, "프로젝트명:" & _fin.Manufacturer, BodyFont)
+                    _doc.addLines(0, "설명:", BodyFont)
+                    _doc.addLines(0, "En. Tensile strength[Ty]:" & Math.Round(_fin.YieldTorque, 3) & "[" & GeneralInfo.Packaging, BodyFont)
+                    _doc.addLines(0, "Nhelix design strength[Qult]:" & Math.Round(_fin.TipStiffness, 3) & "[" & GeneralInfo.Material, BodyFont)
+
+                Next
+                If _fin.HasExternalRC Then
+                    _doc.addLine(0, "콘크리트", BodyFont)
+                    _doc.addSubreport(0, ConcSectionRep(_fin.ConcreteSection, False, Nothing))
+                    If _fin.PrimaryEnvelope IsNot Nothing Then
+                        AddDetaileSectionEnvelopeToReport(_doc, _fin.PrimaryEnvelope, "Derived SLC from Tensile Capacity")
+                    End If
+                End If
+
+
+                _doc.addLines(0, TextBlocks.getBlock("HELICALS", "ANALYSIS"), BodyFont)
+
+                If _fin.HasFins Then
+
+                    _doc.addText(0, "핀 설치간격:" & Math.Round(_fin.CoatingModel.Offset, 3) & Project3D.GeneralInfo.Panel, BodyFont)
+                    _doc.addText(0, "핀 설치각도:" & Math.Round(_fin.CoatingModel.THETA_DEG, 3) & "[도]", BodyFont)
+
+                    Dim fin_conf_index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, _fin.CoatingModel.ConfigTag)
+                    If fin_conf_index >= 0 Then
+                        Dim fin_cofg As PileFinModule.PileFinConfiguration = Project3D.PileFinConfigs(fin_conf_index)
+
+
+                        _doc.addSubreport(0, GenerateFinConfgig(fin_cofg, Project3D.GeneralInfo))
+
+                    Else
+                        _doc.addText(0, "[해당하는 핀제원이 없습니다.]", BodyFont)
+                    End If
+
+                End If
+
+                Return _doc.getReport
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Function
+
+    End Class
+
+End Module

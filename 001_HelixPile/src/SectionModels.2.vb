@@ -1,0 +1,6 @@
+Partial Friend Module SectionModels
+    Public Class ReservedRecord
+
+    End Class
+
+End Module

@@ -1,0 +1,186 @@
+Imports DeepEx
+
+Partial Module SectionPropertyQueries
+#Region "FHWA"
+
+    Private Sub SetFHWAPilePositionFixed(ByRef a As CylinderDrawings.PileRenderer, b As PileRecord, c As FhwaProject)
+        If b.WallThickness.HasValue Then
+            Dim z = FieldConverter.ConvertFHWAFieldToDeepFND(b.WallThickness, , xInDeepFndUnits.LengthUnit)
+            If z.HasValue Then
+                a.Pile.Z = z.Value
+                Console.WriteLine($"Z position {b.WallThickness}ft {z.Value}m converted")
+            End If
+        ElseIf c.ProjectInfo.SiteElevation.HasValue Then
+            Dim value = FieldConverter.ConvertFHWAFieldToDeepFND(c.ProjectInfo.SiteElevation, , xInDeepFndUnits.LengthUnit)
+            If value.HasValue Then
+                a.Pile.Z = value.Value
+            End If
+        Else
+            a.Pile.Z = t
+        End If
+
+        If b.Latitude.HasValue And b.Longitude.HasValue Then
+            Dim x = FieldConverter.ConvertFHWAFieldToDeepFND(b.Longitude * 314, , xInDeepFndUnits.LengthUnit)
+            Dim y = FieldConverter.ConvertFHWAFieldToDeepFND(b.Latitude * 314, , xInDeepFndUnits.LengthUnit)
+            If x.HasValue Then
+                a.Pile.X = x.Value
+            End If
+            If y.HasValue Then
+                a.Pile.Y = y.Value
+            End If
+        Else
+            a.Pile.X = b.PileNumber * 21
+            a.Pile.Y = t
+        End If
+
+    End Sub
+
+    Private Sub SetFHWAPileInstallationMethod(ByRef a As CylinderDrawings.PileRenderer, b As PileRecord)
+        Select Case b.Material?.ToUpper()
+            Case "DC"
+                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+            Case "DT"
+                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+            Case "ES"
+                a.Pile.PileInstallMethod = InstallMethodEnum.Drilled_Shaft_Sound_Socket
+            Case "LD"
+                a.Pile.PileInstallMethod = InstallMethodEnum.Push_In
+            Case "PB"
+                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+            Case "PD"
+                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+            Case Else
+                Select Case b.PileType?.ToUpper()
+                    Case "CFA"
+                        a.Pile.PileInstallMethod = InstallMethodEnum.Drilled_Shaft
+                    Case "HELICAL"
+                        a.Pile.PileInstallMethod = InstallMethodEnum.Push_In
+                    Case Else
+                        If b.PileGroup = "Cast-in-Place" Then
+                            a.Pile.PileInstallMethod = InstallMethodEnum.Cast_In_Place
+                        End If
+                End Select
+        End Select
+        Select Case b.PileType?.ToUpper()
+            Case "STEEL H-PILE"
+                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+            Case "WOOD"
+                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+            Case "CONC PRECAST"
+                a.Pile.PileInstallMethod = InstallMethodEnum.Push_In
+            Case "UNREINFORCED CONC DRIL. PIL SEC"
+                a.Pile.PileInstallMethod = InstallMethodEnum.Cast_In_Place
+            Case "CONC CAISSON"
+                a.Pile.PileInstallMethod = InstallMethodEnum.Drilled_Shaft
+            Case Else
+                a.Pile.PileInstallMethod = InstallMethodEnum.Undefined
+        End Select
+        Select Case b.PileType?.ToUpper()
+            Case "CONC PRECAST", "HELICAL", "UNREINFORCED CONC DRIL. PIL SEC"
+                a.Pile.PileTipPlugCondition = PileTipPlugConditionEnum.Closed_Sealed
+            Case "WOOD"
+                a.Pile.PileInstallMethod = InstallMethodEnum.Driven
+            Case "STEEL PIPE"
+                a.Pile.PileTipPlugCondition = PileTipPlugConditionEnum.Open_Unsealed
+            Case Else
+                a.Pile.PileTipPlugCondition = PileTipPlugConditionEnum.Undefined
+        End Select
+        a.Pile.IsPermanent = True  ' will be updated in Section "CalculateTestingMetaData"
+
+    End Sub
+    Private Sub SetFHWAConstructionDetails(ByRef a As CylinderDrawings.PileRenderer, b As PileRecord)
+        If b.InstallDate.HasValue Then
+            a.Pile.ConstructionDetails = CStr(b.InstallDate.Value)
+        End If
+        If Not String.IsNullOrEmpty(b.Inspector) Then
+            a.Pile.Contractor = b.Inspector
+        End If
+        If Not String.IsNullOrEmpty(b.Remarks) Then
+            a.Pile.Notes = b.Remarks
+        End If
+    End Sub
+    Private Sub ImportLoadTestsFromFHWA(a As FhwaProject, ByRef b As CountryLookup.ProjectModel, c As ProjectRepository)
+        Dim arr As New List(Of LoadTestModule.LoadTestData)
+        For Each lt In a.Tests
+            Try
+                Dim lx As New LoadTestModule.LoadTestData
+                Dim pileRecord = a.Piles.FirstOrDefault(Function(v) v.JobNumber = lt.CycleCount AndAlso v.PnpNumber = lt.TestNumber) 'jobno, pnp
+                If pileRecord IsNot Nothing Then
+                    lx.Name = $"{pileRecord.PileGroup} - {lt.TestType}"
+                    lx.PileID = pileRecord.PileGroup
+                Else
+                    lx.Name = $"Load Test {lt.CycleCount} - Pile {lt.TestNumber}"
+                    lx.PileID = lt.CycleCount.ToString
+                End If
+                Select Case lt.TestType?.ToUpper()
+                    Case "ALT", "ALTERNATE", "SPECIAL"
+                        lx.LoadTestType = LoadTestTypeEnum.Alternate_Method
+                    Case "ABS", "ASTM D-1143", "ASTM D1143"
+                        lx.LoadTestType = LoadTestTypeEnum.ASTM_D_1143
+                    Case "UPL", "ASTM D-3689", "ASTM D3689", "ASTM 3689"
+                        lx.LoadTestType = LoadTestTypeEnum.ASTM_D_3689
+                    Case Else
+                        lx.LoadTestType = LoadTestTypeEnum.Alternate_Method
+                End Select
+
+                Select Case lt.[Operator]?.ToUpper()
+                    Case "C", "COMPRESSIVE", "COMPRESSION"
+                        lx.SortOrder = ComplexPileLoadTestOrientationEnum.Compression
+                        lx.IsTensionTest = False
+                    Case "T", "TENSILE", "TENSION"
+                        lx.SortOrder = ComplexPileLoadTestOrientationEnum.Tension
+                        lx.IsTensionTest = True
+                    Case "H"
+                        lx.IsCompressionTest = True
+                    Case Else
+                        lx.SortOrder = ComplexPileLoadTestOrientationEnum.Compression
+                End Select
+
+                Dim points = c.GetLoadTestDataPoints(lt.CycleCount, lt.TestNumber, a.ProjectInfo.ProjectNumber) ' jobno, pnp, project number
+
+                If points.Count > 0 Then
+                    lx.Curve = Nothing
+                    ReDim lx.Curve.Pressure(points.Count - 1)
+                    ReDim lx.Curve.Displacement(points.Count - 1)
+                    For i = 0 To points.Count - 1
+                        lx.Curve.Pressure(i) = Math.Abs(points(i).Load)
+                        lx.Curve.Displacement(i) = Math.Abs(points(i).Displacement)
+                        Console.WriteLine($"{i} {lx.Curve.Pressure(i)} kN {lx.Curve.Displacement(i)} mm")
+                    Next
+                    If (lx.Curve.Pressure(0) <> t Or lx.Curve.Displacement(0) <> t) Then
+                        lx.Curve.Pressure.Array_InsertPoint(t, 0)
+                        lx.Curve.Displacement.Array_InsertPoint(t, 0)
+                    End If
+                    Console.WriteLine($"{lx.Name} load test with {lx.Curve.Pressure.Length} points imported")
+                Else
+                    Console.WriteLine($"{lx.Name} has no data points")
+                End If
+
+                lx.RemoveDuplicateConsecutivePoints()
+                arr.Add(lx)
+            Catch ext As Exception
+                Console.WriteLine($"Error importing {lt.TestNumber}: {ext.Message}")
+            End Try
+        Next
+        Dim lf = arr.Where(Function(v) Not v.IsCompressionTest).ToList
+        Dim hf = arr.Where(Function(v) v.IsCompressionTest).ToList
+        If lf.Count > 0 Then
+            ReDim b.LoadTestRecords(0 To lf.Count - 1)
+            For i = 0 To lf.Count - 1
+                b.LoadTestRecords(i) = lf(i)
+                b.LoadTestRecords(i).SortOrder = b.LoadTestRecords(i).GetLoadTypeFromDisplacementSum()
+                If b.LoadTestRecords(i).SortOrder = ComplexPileLoadTestOrientationEnum.Tension Then b.LoadTestRecords(i).IsTensionTest = True
+            Next
+            Console.WriteLine($"Load Tests: {lf.Count}")
+        End If
+        If hf.Count > 0 Then
+            ReDim b.StaticLoadTestRecords(0 To hf.Count - 1)
+            For i = 0 To hf.Count - 1
+                b.StaticLoadTestRecords(i) = hf(i)
+                b.StaticLoadTestRecords(i).IsCompressionTest = True
+            Next
+            Console.WriteLine($"Static Load Tests: {hf.Count}")
+        End If
+    End Sub
+#End Region
+End Module

@@ -1,0 +1,515 @@
+Partial Module SectionPropertyQueries
+
+
+#Region "Revised FHWA Import Methods - Enhanced for Proper Boring Matching"
+
+    ''' <summary>
+    ''' REVISED: Enhanced FHWA import method that matches piles with borings
+    ''' </summary>
+    ''' <param name="dbFHWA">FHWA data containing piles and borings</param>
+    ''' <param name="Model">Target model to populate</param>
+    ''' <param name="Deepdb">Database manager for borings and other data</param>
+    Private Sub ImportPilesFromFHWARevised(ByVal dbFHWA As FhwaProject, ByRef Model As CountryLookup.ProjectModel, ByVal Deepdb As ProjectRepository)
+        If dbFHWA Is Nothing OrElse dbFHWA.Piles Is Nothing OrElse dbFHWA.Piles.Count = 0 Then
+            Return
+        End If
+
+        Try
+            'STEP 1: Initialize tracking variables
+            Dim iAssigned_Boring As Integer = -1
+            Dim iAssigned_NonHelicalSection As Integer = -1
+            ReDim Preserve Model.DesignSections(0)
+
+            'Create temporary loading list
+            Dim tLoads As New List(Of UnitConversions.PressureProfile)
+
+            Dim prevKH As Nullable(Of Double) = dbFHWA.ProjectInfo.SiteElevation
+            If prevKH IsNot Nothing Then
+                Dim uCP As Nullable(Of Double) = FieldConverter.ConvertFHWAFieldToDeepFND(dbFHWA.ProjectInfo.SiteElevation, "in", "ft")
+
+                If uCP IsNot Nothing Then
+                    Dim nCP As Double = uCP
+
+
+
+                End If
+
+
+            End If
+
+            'ENHANCED BORING HANDLING
+            If Model.Borings.Count = 1 Then
+                Dim iBoring As New BoringHelpers.Boring(False, False)
+                iBoring.Name = "Bor-1"
+
+                If iBoring.Layers.Count > 1 Then
+
+
+                    iBoring.Layers.Item(1).Ko = 1.3
+
+                End If
+
+                Model.Borings.Add(iBoring)
+            End If
+
+            'PROCESS EACH PILE 
+            For Each iPile In dbFHWA.Piles
+
+                iAssigned_Boring += 1
+
+                Try
+                    'STEP 5B: Create pile from FHWA data
+                    Dim newPile As CylinderDrawings.PileRenderer = CreatePileFromFHWAFixed(iPile, dbFHWA, iAssigned_NonHelicalSection)
+
+                    If newPile IsNot Nothing Then
+
+                        Dim iNHS As List(Of Object) = ImportFHWAPileNonHelicalSectionFixed(Model, iPile, newPile, Model.Borings(1), iAssigned_NonHelicalSection)
+                        Dim startNH As Integer = CountryLookup.NonHelicalSections().Count - 1
+                        CountryLookup.NonHelicalSections().AddRange(iNHS)
+                        Dim endNH As Integer = CountryLookup.NonHelicalSections().Count - 1
+                        Dim iNH As Integer = CountryLookup.NonHelicalSections().Count - 1
+
+
+                        newPile.Pile.CoordX = 0
+                        Dim acts As Double = 0
+                        If (endNH - startNH = 1) Then
+                            Dim Section1 As New HelixPile.Lsection(1, 0)
+                            Section1.LowerBound = 0.0
+                            Section1.UpperBound = newPile.Pile.Lfix
+                            Section1.Increment = newPile.Pile.Lfix
+                            Section1.NonHelicalIndex = iNH
+
+                            newPile.Pile.Sections.Add(Section1)
+                        Else
+                            Dim ACT_L As Double = 0
+                            Dim dLi As Double = newPile.Pile.CoordY
+                            Dim isTampered As Boolean = False
+
+                            If iPile.PileType?.ToUpper = "STEEL" AndAlso (endNH - startNH = 3) Then
+                                dLi = Math.Min(30.48, Math.Max(0.3, newPile.Pile.Lfix - 0.3)) 'zero is not admissable as length of a section 
+
+                                isTampered = True
+                                Console.WriteLine(String.Format("AVOIDING INTRODUCING A TAMPERED SECTION AT PILE TIP SINCE BOTTOM CLEAN OUT WAS USED ---dLi= {0} --Tamped= {1}", dLi, isTampered))
+
+                                'INTRODUCING 3 SECTIONS 
+
+                                Dim indexBC As Integer = endNH - 1
+                                Dim secBC As New HelixPile.Lsection(1, 0)
+                                secBC.LowerBound = ACT_L
+                                secBC.UpperBound = ACT_L + newPile.Pile.Lfix - dLi
+                                secBC.Increment = secBC.UpperBound - secBC.LowerBound
+                                secBC.NonHelicalIndex = indexBC
+
+                                newPile.Pile.Sections.Add(secBC)
+
+                                ACT_L += newPile.Pile.Lfix - dLi
+
+                                Dim secMidTip As New HelixPile.Lsection(1, 0)
+                                secMidTip.LowerBound = ACT_L
+                                secMidTip.UpperBound = newPile.Pile.Lfix
+                                secMidTip.Increment = secMidTip.UpperBound - secMidTip.LowerBound
+                                secMidTip.NonHelicalIndex = endNH
+                                secMidTip.IsTampered = True
+                                newPile.Pile.Sections.Add(secMidTip)
+
+                            ElseIf iPile.PileType?.ToUpper = "CASED" AndAlso endNH - startNH = 3 Then ' Different for benchmark
+
+                                dLi = Math.Min(0.6, Math.Max(0.3, newPile.Pile.Lfix - 0.3)) 'zero is not admissable as length of a section 
+
+                                isTampered = True
+                                Console.WriteLine(String.Format("AVOIDING INTRODUCING A TAMPERED SECTION AT PILE TIP SINCE BOTTOM CLEAN OUT WAS USED ---dLi= {0} --Tamped= {1}", dLi, isTampered))
+
+                                'INTRODUCING 3 SECTIONS 
+
+                                Dim indexBC As Integer = endNH - 1
+                                Dim secBC As New HelixPile.Lsection(1, 0)
+                                secBC.LowerBound = ACT_L
+                                secBC.UpperBound = ACT_L + newPile.Pile.Lfix - dLi
+                                secBC.Increment = secBC.UpperBound - secBC.LowerBound
+                                secBC.NonHelicalIndex = indexBC
+
+                                newPile.Pile.Sections.Add(secBC)
+
+                                ACT_L += newPile.Pile.Lfix - dLi
+
+                                Dim secMidTip As New HelixPile.Lsection(1, 0)
+                                secMidTip.LowerBound = ACT_L
+                                secMidTip.UpperBound = newPile.Pile.Lfix
+                                secMidTip.Increment = secMidTip.UpperBound - secMidTip.LowerBound
+                                secMidTip.NonHelicalIndex = endNH
+                                secMidTip.IsTampered = True
+                                newPile.Pile.Sections.Add(secMidTip)
+
+                            ElseIf iPile.PileType?.ToUpper = "DRILLED" AndAlso endNH - startNH = 3 Then 'Different for benchmark
+
+                                dLi = 0.3
+                                isTampered = False
+                                Console.WriteLine(String.Format("AVOIDING INTRODUCING A TAMPERED SECTION AT PILE TIP SINCE BOTTOM CLEAN OUT WAS USED ---dLi= {0} --Tamped= {1}", dLi, isTampered))
+
+                                'INTRODUCING 3 SECTIONS 
+
+                                Dim indexBC As Integer = endNH - 1
+                                Dim secBC As New HelixPile.Lsection(1, 0)
+                                secBC.LowerBound = ACT_L
+                                secBC.UpperBound = ACT_L + newPile.Pile.Lfix - dLi
+                                secBC.Increment = secBC.UpperBound - secBC.LowerBound
+                                secBC.NonHelicalIndex = indexBC
+
+                                newPile.Pile.Sections.Add(secBC)
+
+                                ACT_L += newPile.Pile.Lfix - dLi
+
+                                'TIP
+
+                                Dim secMidTip As New HelixPile.Lsection(1, 0)
+                                secMidTip.LowerBound = ACT_L
+                                secMidTip.UpperBound = newPile.Pile.Lfix
+                                secMidTip.Increment = secMidTip.UpperBound - secMidTip.LowerBound
+                                secMidTip.NonHelicalIndex = endNH
+                                secMidTip.IsTampered = True
+                                newPile.Pile.Sections.Add(secMidTip)
+
+
+                            Else
+                                For [iN] As Integer = endNH To startNH + 1 Step -1
+
+
+                                    Dim iSection As New HelixPile.Lsection(1, 0)
+
+                                    iSection.LowerBound = ACT_L
+                                    iSection.UpperBound = ACT_L + dLi
+
+                                    iSection.Increment = iSection.UpperBound - iSection.LowerBound
+
+                                    iSection.NonHelicalIndex = [iN]
+                                    newPile.Pile.Sections.Add(iSection)
+
+                                    ACT_L += dLi
+                                Next
+
+
+                            End If
+
+                            If newPile.Pile.Sections.Count > 1 Then
+
+                                newPile.Pile.Sections.Item(newPile.Pile.Sections.Count - 1).IsTampered = isTampered
+                            End If
+
+                            If ACT_L >= newPile.Pile.Lfix Then acts = ACT_L - newPile.Pile.Lfix
+
+                        End If
+
+                        'Ensure DesignSections array has capacity
+                        If iAssigned_Boring > Model.DesignSections.GetUpperBound(0) Then
+                            SummaryTableBuilder.ADD_DesignSection(Model.DesignSections, False)
+                        End If
+
+                        'STEP 5E: Get the pre-initialized pile section
+                        Dim pile As SummaryTableBuilder.DesignSection = Model.DesignSections(iAssigned_Boring)
+
+                        ProjectInfoHelper.CopyProjectInfoLocationData(Model.GeneralInfo, pile.ProjectInfo)
+                        ProjectInfoHelper.CopyProjectInfoLocationData(Model.GeneralInfo, pile.Geometry)
+
+
+                        'STEP 5F: Configure pile using existing method
+                        ConfigureFHWADesignSectionFixed(pile, iPile, dbFHWA, newPile, acts)
+
+                        'STEP 5G: Link load tests (existing method)
+                        LinkFHWALoadTestsToFoundationFixed(pile, iPile, dbFHWA.Tests)
+
+                        'ESTABLISH BORING ASSOCIATION - ENHANCED METHOD
+
+                        'Try boring association with database connection (Enhanced method)
+                        Try
+                            Using conn = Deepdb.Database.CreateConnection()
+                                conn.Open()
+                                pile.BoringIndex = AssignExplorationToFoundation(conn, pile, iPile, Model.Borings, Model.CptRecords, iAssigned_Boring, Deepdb)
+                            End Using
+                        Catch dbEx As Exception
+                            Console.WriteLine(String.Format("Database boring association failed for pile {0}: {1}", iPile.PileGroup, dbEx.Message))
+
+
+                            pile.BoringIndex = Math.Max(1, Math.Min(iAssigned_Boring + 1, Model.Borings.Count - 1))
+                        End Try
+
+
+                        If Model.Borings(pile.BoringIndex).Name.StartsWith(pyEnums.CPT_PREFIX) Then
+
+                            If pile.CPTindex < 0 Then
+
+                                Dim Cindex As Integer = CptAnalysis.CptSounding.ReturnIndexFromName(Model.CptRecords, Model.Borings(pile.BoringIndex).Name, True)
+                                pile.CPTindex = Cindex
+
+                            End If
+
+
+                        End If
+
+
+                        'MOVE BORING LOCATION
+                        If pile.Stages(0).LeftSurface(0).Y <> Model.Borings(pile.BoringIndex).Layers(1).EL Then
+
+                            Dim diff_Y As Double = pile.Stages(0).LeftSurface(0).Y - Model.Borings(pile.BoringIndex).Layers(1).EL
+
+                            SummaryTableBuilder.Move_Boring(Model.Borings(pile.BoringIndex), 0, diff_Y)
+
+                        End If
+
+                        For Each iStage In pile.Stages
+
+                            If iStage.LeftSurface(0).Y < iStage.WaterData.Z AndAlso iStage.LeftSurface(0).Y < 0 Then
+
+                                iStage.WaterData.Z = 0
+                                iStage.WaterData.a = 0
+
+                            End If
+                        Next
+
+
+                        'STEP 5H: Set bottom elevation
+                        Dim bot_Absolute As Double = Model.Borings(pile.BoringIndex).ReturnBottomElevation(pile.ProjectInfo.Bottom)
+
+                        bot_Absolute = Math.Min(bot_Absolute, pile.Anchors3(0).Pile.CoordZ - pile.Anchors3(0).Pile.Lfix)
+
+                        bot_Absolute = bot_Absolute - 0.5
+
+                        'CAUTION: bottom is not relative to surface: instead it is effective
+                        pile.ProjectInfo.Bottom = bot_Absolute
+                        pile.Geometry.Bottom = bot_Absolute
+                        pile.GroundProfile.Ymin = bot_Absolute
+
+                        'set option to use equations to build pile-soil springs
+                        pile.SPTindex = -1 '<0 is false i.e. parameters are supplied as input
+                        pile.Stages(0).GeneralInfo.Soil_EstimateSu_FromSPT = False 'UNDRAINED soil SHEAR STRENGTH will be supplied as input
+                        pile.Stages(0).GeneralInfo.SoilFrictionFromSPT = 0 'SOIL FRICTION ANGLE will be supplied as input
+                        pile.Stages(0).GeneralInfo.Soil_EstimateE_FromSPT = False
+
+                        If Model.SptRecords.Count > 0 Then
+
+                            'check if a matching sounding exists in the database
+                            Dim iSPT_Match As Integer = SptAnalysis.BoringRecord.ReturnIndexFromName(Model.SptRecords, Model.Borings(pile.BoringIndex).Name, True)
+
+                            If iSPT_Match > 0 Then
+
+                                pile.SPTindex = iSPT_Match
+
+                                'setting the indices up for the SPT -MODEL 
+                                pile.Stages(0).GeneralInfo.Soil_EstimateE_FromSPT = True
+                                pile.Stages(0).GeneralInfo.Soil_EstimateSu_FromSPT = True 'CAREFUL this flags the soil to compute su based on SPT instead of soil strength 
+                                pile.Stages(0).GeneralInfo.SoilFrictionFromSPT = 1
+
+
+                            End If
+
+                        End If
+
+                    End If
+
+                Catch pileEx As Exception
+                    Console.WriteLine(String.Format("Error processing pile {0}: {1}", iPile.PileGroup, pileEx.Message))
+                    'Continue processing other piles
+                End Try
+
+            Next
+
+            'PILE SETTLEMENT CRITERIA
+            If CodeTables.PileSettlementCriteria IsNot Nothing Then
+
+
+                ReDim Preserve CodeTables.PileSettlementCriteria(0)
+                CodeTables.PileSettlementCriteria(0) = New FailureCriteria.CriterionSettings
+
+                CodeTables.PileSettlementCriteria(0).SetFrom_Davisson(3)
+
+            End If
+
+        Catch ex As Exception
+            Throw New Exception(String.Format("Error in enhanced pile import: {0}", ex.Message), ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Create pile analysis object from FHWA pile data with enhanced error handling
+    ''' </summary>
+    Private Function CreatePileFromFHWAFixed(ByVal sourcePile As PileRecord, ByVal dbFHWA As FhwaProject, ByRef v As Integer) As CylinderDrawings.PileRenderer
+        Dim final_pile As New CylinderDrawings.PileRenderer
+        Try
+
+            'Basic identification
+            final_pile.Pile.Name = If(String.IsNullOrEmpty(sourcePile.PileGroup),
+                               String.Format("Pile_{0}", sourcePile.PileNumber),
+                               sourcePile.PileGroup)
+
+            'populate step tapered object
+            If sourcePile.PileType?.ToUpper = "TAPERED" Then
+
+                PopulateStepTaperProperties(sourcePile)
+
+            End If
+
+            SetFHWAPileGeometryFixed(final_pile, sourcePile)
+            SetFHWAPileInstallationMethod(final_pile, sourcePile)
+            SetFHWAPilePositionFixed(final_pile, sourcePile, dbFHWA)
+            SetFHWAConstructionDetails(final_pile, sourcePile)
+
+            final_pile.Pile.Redim_Support_Nstages(0)
+            final_pile.Redim_ResultsNstages(0, False)
+
+            'Configuration settings
+            final_pile.Pile.IsActive(0) = True
+            final_pile.Pile.kUnbraced = 0.3
+            final_pile.Pile.Angle = 0
+
+            'Pile type configuration with error handling
+            Try
+                final_pile.Pile.DeepFoundationTypeCode = CodeTables.PileModel.GetDeepFoundationTypeConstant(sourcePile.PileType)
+                final_pile.Pile.PileTipTreatment = CodeTables.PileModel.GetPileTipTreatmentFromCode(sourcePile.Tip)
+                final_pile.Pile.BottomCleanOutMethod = CodeTables.PileModel.GetBottomCleanOutConstant(sourcePile.BottomCleanOutMethod)
+                final_pile.Pile.ConcretePlacementMethod = CodeTables.PileModel.GetConstructionMethodConstant(sourcePile.Hammer)
+
+            Catch propEx As Exception
+                ' Continue with pile creation even if some settings fail
+
+            End Try
+
+            Return final_pile
+
+        Catch ex As Exception
+            Console.WriteLine(String.Format("Error in CreatePileFromFHWAFixed for {0}: {1}", sourcePile.PileGroup, ex.Message))
+            Return Nothing
+        End Try
+    End Function
+
+#End Region
+
+
+    Private Sub PopulateStepTaperProperties(sourcePile As PileRecord)
+
+        If sourcePile.ExtraData IsNot Nothing Then
+
+
+            Try
+
+
+                If sourcePile.ExtraData.ContainsKey("TaperStep_distance_last_section") AndAlso
+                     sourcePile.ExtraData("TaperStep_distance_last_section") IsNot Nothing Then
+
+                    Dim nVal As Object = sourcePile.ExtraData("TaperStep_distance_last_section")
+                    If TypeOf nVal Is Double Then
+                        'driven >> casting to double  can be done
+                        sourcePile.ConcreteGrade = CType(nVal, Double)
+                    Else
+                        Dim nStr As String = nVal.ToString()
+
+                        Dim sucean As Boolean = Double.TryParse(nStr, sourcePile.ConcreteGrade)
+                    End If
+
+                End If
+
+                If sourcePile.ExtraData.ContainsKey("TaperStep_length_standard") AndAlso
+                     sourcePile.ExtraData("TaperStep_length_standard") IsNot Nothing Then
+
+                    Dim nVal As Object = sourcePile.ExtraData("TaperStep_length_standard")
+                    If TypeOf nVal Is Double Then
+                        'driven >> casting to double  can be done
+                        sourcePile.Slump = CType(nVal, Double)
+                    Else
+                        Dim nStr As String = nVal.ToString()
+
+                        Dim sucean As Boolean = Double.TryParse(nStr, sourcePile.Slump)
+                    End If
+
+                End If
+
+
+                If sourcePile.ExtraData.ContainsKey("Base_Diameter") AndAlso
+                     sourcePile.ExtraData("Base_Diameter") IsNot Nothing Then
+
+                    sourcePile.Reinforcement = sourcePile.ExtraData("Base_Diameter").ToString
+
+                End If
+
+                If sourcePile.ExtraData.ContainsKey("ShaftToTipDiameterDifference") AndAlso
+                     sourcePile.ExtraData("ShaftToTipDiameterDifference") IsNot Nothing Then
+
+                    Dim nVal As Object = sourcePile.ExtraData("ShaftToTipDiameterDifference")
+                    If TypeOf nVal Is Double Then
+                        'driven >> casting to double  can be done
+                        sourcePile.Pressure = CType(nVal, Double)
+                    Else
+                        Dim nStr As String = nVal.ToString()
+
+                        Dim sucean As Boolean = Double.TryParse(nStr, sourcePile.Pressure)
+                    End If
+
+                End If
+
+                If sourcePile.ExtraData.ContainsKey("ST_Length_top") AndAlso
+                     sourcePile.ExtraData("ST_Length_top") IsNot Nothing Then
+
+                    Dim nVal As Object = sourcePile.ExtraData("ST_Length_top")
+                    If TypeOf nVal Is Double Then
+                        'driven >> casting to double  can be done
+                        sourcePile.Rate = CType(nVal, Double)
+                    Else
+                        Dim nStr As String = nVal.ToString()
+
+                        Dim sucean As Boolean = Double.TryParse(nStr, sourcePile.Rate)
+                    End If
+
+                End If
+
+
+                If sourcePile.ExtraData.ContainsKey("ST_Length_mid") AndAlso
+                     sourcePile.ExtraData("ST_Length_mid") IsNot Nothing Then
+
+                    Dim nVal As Object = sourcePile.ExtraData("ST_Length_mid")
+                    If TypeOf nVal Is Double Then
+                        'driven >> casting to double  can be done
+                        sourcePile.Depth5 = CType(nVal, Double)
+                    Else
+                        Dim nStr As String = nVal.ToString()
+
+                        Dim sucean As Boolean = Double.TryParse(nStr, sourcePile.Depth5)
+                    End If
+
+
+                End If
+
+
+                If sourcePile.ExtraData.ContainsKey("ST_Length_bottom") AndAlso
+                     sourcePile.ExtraData("ST_Length_bottom") IsNot Nothing Then
+
+                    Dim nVal As Object = sourcePile.ExtraData("ST_Length_bottom")
+                    If TypeOf nVal Is Double Then
+                        'driven >> casting to double  can be done
+                        sourcePile.Weight = CType(nVal, Double)
+                    Else
+                        Dim nStr As String = nVal.ToString()
+
+                        Dim sucean As Boolean = Double.TryParse(nStr, sourcePile.Weight)
+                    End If
+
+                End If
+
+                Console.WriteLine("The following values for the STEP-TAPER PILE WAS SET:")
+
+
+                Console.WriteLine(String.Format("TP-LastSectionDistance-ST-L_bot= {0} (m)", sourcePile.ConcreteGrade))
+                Console.WriteLine(String.Format("TP-LengthtanperSection-ST-L_mid= {0} (m)", sourcePile.Slump))
+                Console.WriteLine(String.Format("BaseDiameter-Hpile_cm.X= {0} cm ", sourcePile.Reinforcement))
+                Console.WriteLine(String.Format("TaperHead-ST-L_to= {0}", sourcePile.Rate))
+                Console.WriteLine(String.Format("TaperBottom-ST-DL_bot= {0}", sourcePile.Weight))
+
+
+            Catch ex As Exception
+
+                Console.WriteLine(String.Format("ERROR: SETTING UP THE STEP-TAPER PILE FAILED WITH MESSAGE: {0}", ex.Message))
+
+            End Try
+
+        End If
+
+    End Sub
+
+End Module

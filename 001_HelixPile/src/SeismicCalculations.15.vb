@@ -1,0 +1,303 @@
+Imports System.Math
+
+Partial Module SeismicCalculations
+
+    Partial Public Class EquilibriumSolver
+        Public Shared Function CALC_EQ_FX_FromAutoSearch(ByRef DesignSectionIndex As Integer, ByRef ByActiveOrPassive As Integer, ByRef Uw As WallAnalysis.WallSolver, ByRef sgv As StageListHelpers.StageSettings, ByRef SectionLinePassiveName As String, ByRef SectionLineActiveName As String, _
+                                                    ByRef units As ProjectInfoHelper.ProjectInfo2, ByRef CALCS As Boolean, ByRef sw As FormulaFormatting.FractionBuilder) As Boolean
+            CALC_EQ_FX_FromAutoSearch = False
+            If sgv.FactorSettingsLeft.nsq Is Nothing Then Exit Function
+            With sgv
+                sw.Add_SimpleText(TextDecoder.Decode("", 61173))
+                Dim Max_Plength As Double
+                Dim lastdz As Integer
+                If .EQ_Hexc Then
+                    Dim InitialElev As Double = .ReturnSideElev(-ByActiveOrPassive)
+                    For i As Integer = 0 To .FactorSettingsLeft.nsq.GetUpperBound(0)
+                        If .FactorSettingsLeft.nsq(i).nsh.Y <= InitialElev Then
+                            lastdz = i
+                            Exit For
+                        End If
+                    Next
+                    If lastdz = 0 Then
+                        Dim ViewElev = .ReturnSideElev(ByActiveOrPassive)
+                        Max_Plength = .FactorSettingsLeft.nsq(lastdz).k * (ViewElev - InitialElev) / (ViewElev - .FactorSettingsLeft.nsq(lastdz).nsh.Y)
+                    Else
+                        Max_Plength = GeometryHelpers.Find_VALinBetweenX(InitialElev, .FactorSettingsLeft.nsq(lastdz).nsh.Y, .FactorSettingsLeft.nsq(lastdz).k, .FactorSettingsLeft.nsq(lastdz - 1).nsh.Y, .FactorSettingsLeft.nsq(lastdz - 1).k)
+                    End If
+
+                Else
+                    For i As Integer = 0 To .FactorSettingsLeft.nsq.GetUpperBound(0)
+                        Max_Plength = Max(Max_Plength, .FactorSettingsLeft.nsq(i).k)
+                    Next
+                End If
+                Dim BI As Integer = WallDesign.Find_iAtEL(Uw, .WallBottomActive)
+                Dim WallBottomText As String = TextDecoder.Decode("Wall Bottom Elev = ", 62281) & Math.Round(Uw.RES.EL(BI), 3) & units.Panel
+                Dim WTIndex As Integer
+                If ByActiveOrPassive <= 0 Then
+                    WTIndex = WallDesign.Find_iAtEL(Uw, sgv.RightSurface(0).Y)
+                Else
+                    Dim lastu = sgv.LeftSurface.GetUpperBound(0)
+                    WTIndex = WallDesign.Find_iAtEL(Uw, sgv.LeftSurface(lastu).Y)
+                End If
+                If .EQ_Hexc Then
+                    BI = WTIndex
+                    If BI < 0 Then
+                        Exit Function
+                    End If
+                    Dim WaterSurfaceText As String = TextDecoder.Decode("Water Surface Elev = ", 62804) & Math.Round(Uw.RES.EL(BI), 3) & units.Panel
+                End If
+                Dim WLIndex As Integer = Uw.RES.bc(DesignSectionIndex)
+                Dim WTEL As Double = sgv.LeftSurface(sgv.LeftSurface.GetUpperBound(0)).Y
+                Dim WBEL As Double = sgv.RightSurface(0).Y
+                Select Case ByActiveOrPassive
+                    Case -1
+                        If WBEL > WTEL Then
+                            WLIndex = WallDesign.Find_iAtEL(Uw, WTEL)
+                            BI = WallDesign.Find_iAtEL(Uw, sgv.WallBottomActive)
+                        End If
+                    Case 1
+                        If WBEL < WTEL Then
+                            WLIndex = WallDesign.Find_iAtEL(Uw, WBEL)
+                            BI = WallDesign.Find_iAtEL(Uw, sgv.WallBottomActive)
+                        End If
+                End Select
+                Dim WaterLevelText As String = TextDecoder.Decode("Water Surface Elev = ", 57945) & Math.Round(Uw.RES.EL(WLIndex), 3) & units.Panel
+                If .EQ_MO_TO_ROCK Then
+                    Dim GoBacki As Integer = -1
+                    Select Case ByActiveOrPassive
+                        Case -1
+                            For i As Integer = WLIndex To BI
+                                If Uw.ActiveSpringsB(i).SoilType(DesignSectionIndex) = 5 Then
+                                    GoBacki = i
+                                    Exit For
+                                End If
+                            Next
+                        Case 1
+                            For i As Integer = WLIndex To BI
+                                If Uw.PassiveSpringsB(i).SoilType(DesignSectionIndex) = 5 Then
+                                    GoBacki = i
+                                    Exit For
+                                End If
+                            Next
+                    End Select
+                    If GoBacki > WLIndex Then
+                        BI = GoBacki
+                        SectionLinePassiveName &= SectionLineActiveName & TextDecoder.Decode(" and go back to Elev ", 62016) & Math.Round(Uw.RES.EL(GoBacki), 3) & TextDecoder.Decode("m", 62230)
+                        If CALCS Then sw.Add_SimpleText(TextDecoder.Decode(" and go back to Elev ", 62016) & Math.Round(Uw.RES.EL(GoBacki), 3))
+                    End If
+                End If
+                lastdz = Uw.RES.EL.GetUpperBound(0)
+                Dim Plength(lastdz) As Double
+                Dim TrapezSurafce(lastdz) As Double
+                Dim TotalTraphezHeight = Uw.RES.EL(WLIndex) - Uw.RES.EL(BI)
+
+                EQ_DistributeTrapezoid(sgv, Uw, WLIndex, TotalTraphezHeight, Max_Plength, BI, WTIndex, SectionLinePassiveName, SectionLineActiveName, Plength, TrapezSurafce, units, CALCS, sw)
+                EQ_PassToWall(Uw, DesignSectionIndex, ByActiveOrPassive, Plength, TrapezSurafce, sgv, BI)
+                CALC_EQ_FX_FromAutoSearch = True
+            End With
+        End Function
+        Public Shared Sub CALC_EQ_Hydrodynamic(ByRef DesignSectionIndex As Integer, ByRef ViewActivePassiveIndex As Integer, ByRef IsBasementEQ As Integer, ByRef Uw As WallAnalysis.WallSolver, ByRef sgv As StageListHelpers.StageSettings, ByRef grueff As FlowBoundaryHelpers.FlowSettings, ByRef units As ProjectInfoHelper.ProjectInfo2, ByVal RedLine As BoringHelpers.Boring, _
+                                               ByRef rnd As SoilCodeDefaults.SoilCodeSet, ByRef HydroStatic() As Double, ByRef DynSoilPressure() As Double, ByRef GetColor As Boolean, ByRef SoilLineName As String, _
+                                               ByRef TotalDeepSoilList As List(Of EarthPressure.SoilLayer2), ByRef sf As SummaryTableBuilder.DesignSection, ByRef InsideSegment As Boolean, ByRef IncludeInLongCalc As Boolean, ByRef sw As FormulaFormatting.FractionBuilder, ByRef ByRefValue As CountryLookup.ProjectModel)
+            If InsideSegment Then
+                If IsBasementEQ <= 0 Then
+                    sf.SurfaceLines(0).GenerateEquivalentBoringAtX(DesignSectionIndex, Uw.RES.x, sf, RedLine, TotalDeepSoilList, ByRefValue)
+                Else
+                    sf.SurfaceLines(0).GenerateEquivalentBoringAtX(DesignSectionIndex, Uw.XCoordinate() + Uw.RES.W, sf, RedLine, TotalDeepSoilList, ByRefValue)
+                End If
+            End If
+            Dim EQ_limit_Water = BinaryResources.GetDouble(454)
+            EQ_limit_Water *= UnitConversions.MaterialTable(1).L / UnitConversions.MaterialTable(units.UnitSystem - 1).L
+            If IncludeInLongCalc And ViewActivePassiveIndex = -1 Then
+                sw.Add_SimpleEqual(TextDecoder.Decode("Pressure Limit for difference soil types", 59982), TextDecoder.Decode("", 58686), Math.Round(EQ_limit_Water, BinaryResources.GetInt(20)), units.Panel & TextDecoder.Decode("g/(m*s2)", 60414))
+            End If
+            Dim WaterIndex = Uw.NodeCount()
+            If sgv.EQ_Hexc Then WaterIndex = Uw.RES.bb(DesignSectionIndex)
+            Dim PressEndi = Uw.NodeCount()
+            If sgv.EQ_Hexc Then
+                WaterIndex = PressEndi
+                Select Case WaterIndex
+                    Case Is < 0
+                        Exit Sub
+                End Select
+            End If
+            ReDim HydroStatic(WaterIndex), DynSoilPressure(WaterIndex)
+            If sgv.EQ_IgnoreFreeWaterHydrodynamic Then
+                If IncludeInLongCalc Then sw.Add_SimpleText(TextDecoder.Decode("Calculations for hygrodynamic pressure are not performed because they are assumed to be small due to the short duration of the earthquake (very high Impulse in short time).", 59262))
+                Exit Sub
+            End If
+            Dim SurfaceElevRight As Double
+            Dim SurfaceElevLeft As Double
+            Dim ES As Integer
+            Dim MaxElS As Double
+            Dim ActualRight As Double
+            Dim RightMaxSurface As Double
+            Dim Elev As Double
+            If IsBasementEQ <= 0 Then
+                MaxElS = SurfaceCalculations.Y_SurfaceNoWalls(Uw.XCoordinate() + Uw.RES.W, sgv)
+                ActualRight = Uw.ReturnBottom()
+                PressEndi = Uw.NodeCount()
+            Else
+                PressEndi = CInt(Uw.ReturnBottom())
+                RightMaxSurface = SurfaceCalculations.Y_SurfaceNoWalls(Uw.XCoordinate(), sgv)
+            End If
+            If IsBasementEQ <= 0 Then
+                MaxElS = SurfaceCalculations.Y_SurfaceNoWalls(Uw.XCoordinate(), sgv)
+                Elev = sgv.WaterData.Z
+                RightMaxSurface = MaxElS
+            Else
+                MaxElS = SurfaceCalculations.Y_SurfaceNoWalls(Uw.XCoordinate() + Uw.RES.W, sgv)
+                ES = Uw.Find_iAtEL(MaxElS)
+                Elev = sgv.WaterData.a
+                ActualRight = MaxElS
+
+            End If
+            ES = Max(ES, 0)
+            sgv.GetLeftRightWaterElev(SurfaceElevLeft, SurfaceElevRight, Uw)
+            Dim PBEndL As Double = Max(SurfaceElevLeft - Uw.RES.EL(WaterIndex), BinaryResources.GetDouble(8))
+            Dim PBEndR As Double = Max(SurfaceElevRight - Uw.RES.EL(WaterIndex), BinaryResources.GetDouble(8))
+            Dim G As Double = BinaryResources.GetDouble(9)
+            Dim p0 As Double = grueff.Height * units.Gap
+            Dim aOverG = Abs(sgv.EQ_ax)
+            Dim PBMax As Double = aOverG * G
+            Dim GoBackElev As Integer = -1
+            Dim PressureAt_y As Double
+            Dim WriteDetails As Boolean
+            For y = 0 To WaterIndex
+                If Uw.RES.EL(y) < SurfaceElevLeft Then
+                    WriteDetails = False
+                    If sgv.fm Then
+                        If Uw.RES.EL(y) >= RightMaxSurface Then GoTo L1
+                    End If
+                    PressureAt_y = DynamicWaterPressure(p0, PBMax, PBEndL, SurfaceElevLeft, Uw.RES.EL(y), GetColor, Uw.WaterPressureO(y, DesignSectionIndex))
+                    If IncludeInLongCalc Then
+                        If GoBackElev <> Uw.ActiveSpringsA(y).SoilIndex(DesignSectionIndex) Or y = WaterIndex Or y = PressEndi Then
+                            sw.Add_SimpleText(TextDecoder.Decode("Elevation for PW=", 62506) & Math.Round(Uw.RES.EL(y), 3))
+                            PressureAt_y = DynamicWaterPressure(p0, PBMax, PBEndL, SurfaceElevLeft, Uw.RES.EL(y), GetColor, Uw.WaterPressureO(y, DesignSectionIndex), sw, units)
+                            GoBackElev = Uw.ActiveSpringsA(y).SoilIndex(DesignSectionIndex)
+                            WriteDetails = True
+                        End If
+                    End If
+                Else
+                    PressureAt_y = BinaryResources.GetDouble(8)
+                    GoTo L1
+                End If
+                'Closer look
+                If Uw.RES.EL(y) >= RightMaxSurface And sgv.WallTopActive > RightMaxSurface Then
+                Else
+                    Select Case ViewActivePassiveIndex
+                        Case -1
+                            If Uw.RES.EL(y) <= RightMaxSurface Then
+                                Dim kp = UnitConversions.SoilAt_XYZ(DesignSectionIndex, Uw.RES.x, Uw.RES.EL(y), sgv, RedLine, ByRefValue.Sleeves, rnd, False, sf, False, False, False, ByRefValue).ShearStiffnessX
+                                If kp < EQ_limit_Water Then
+                                    PressureAt_y = BinaryResources.GetDouble(8)
+                                    If IncludeInLongCalc Then
+                                        If WriteDetails Then
+                                            sw.Add_SimpleEqual(TextDecoder.Decode("Kp", 59982), TextDecoder.Decode("", 62426), Math.Round(kp, BinaryResources.GetInt(19)), units.Panel & TextDecoder.Decode("", 63554))
+                                            sw.Add_SimpleEqual(TextDecoder.Decode("Kp", 63609), TextDecoder.Decode("", 61384), TextDecoder.Decode("", 60490), units.Grade & TextDecoder.Decode("", 59541))
+                                            WriteDetails = False
+                                        End If
+                                    End If
+                                End If
+                            End If
+                        Case 0
+                            PressureAt_y = BinaryResources.GetDouble(8)
+                            If IncludeInLongCalc Then
+                                If WriteDetails Then
+                                    sw.Add_SimpleEqual(TextDecoder.Decode("Kp", 63609), TextDecoder.Decode("", 61384), TextDecoder.Decode("", 60490), units.Grade & TextDecoder.Decode("", 59541))
+                                    WriteDetails = False
+                                End If
+                            End If
+
+                        Case 1
+                            'PressureAt_y remains the same
+                    End Select
+                    WriteDetails = False
+                End If
+L1:
+                HydroStatic(y) = PressureAt_y
+                DynSoilPressure(y) = PressureAt_y
+
+            Next
+            If MaxElS > Elev Then
+                Try
+                    HydroStatic(ES) = BinaryResources.GetDouble(8)
+                Catch ex As Exception
+
+                End Try
+
+            End If
+            'Now Passive
+            GoBackElev = -1
+            For y = 0 To WaterIndex
+                If Uw.RES.EL(y) < SurfaceElevRight Then
+                    WriteDetails = False
+                    If sgv.fn Then
+                        If Uw.RES.EL(y) >= ActualRight Then GoTo L2
+                    End If
+                    PressureAt_y = DynamicWaterPressure(p0, PBMax, PBEndR, SurfaceElevRight, Uw.RES.EL(y), GetColor, Uw.WaterPressureP(y, DesignSectionIndex))
+                    If IncludeInLongCalc Then
+                        If GoBackElev <> Uw.PassiveSpringsA(y).SoilIndex(DesignSectionIndex) Or y = WaterIndex Or y = PressEndi Then
+                            sw.Add_SimpleText(TextDecoder.Decode("Elevation for PW=", 63478) & Math.Round(Uw.RES.EL(y), 3))
+                            PressureAt_y = DynamicWaterPressure(p0, PBMax, PBEndR, SurfaceElevRight, Uw.RES.EL(y), GetColor, Uw.WaterPressureP(y, DesignSectionIndex), sw, units)
+                            GoBackElev = Uw.PassiveSpringsA(y).SoilIndex(DesignSectionIndex)
+                            WriteDetails = True
+                        End If
+                    End If
+                Else
+                    PressureAt_y = BinaryResources.GetDouble(8)
+                    GoTo L2
+                End If
+                'Closer look
+                If Uw.RES.EL(y) >= ActualRight And sgv.WallTopActive > ActualRight Then
+                Else
+                    Select Case ViewActivePassiveIndex
+                        Case -1
+                            If Uw.RES.EL(y) <= ActualRight Then
+                                Dim kp = UnitConversions.SoilAt_XYZ(DesignSectionIndex, Uw.RES.x, Uw.RES.EL(y), sgv, RedLine, ByRefValue.Sleeves, rnd, False, sf, False, False, False, ByRefValue).ShearStiffnessX
+                                If kp < EQ_limit_Water Then
+                                    PressureAt_y = BinaryResources.GetDouble(8)
+                                    If IncludeInLongCalc Then
+                                        If WriteDetails Then
+                                            sw.Add_SimpleEqual(TextDecoder.Decode("Kp", 59982), TextDecoder.Decode("", 62426), Math.Round(kp, BinaryResources.GetInt(19)), units.Panel & TextDecoder.Decode("", 63554))
+                                            sw.Add_SimpleEqual(TextDecoder.Decode("Kp", 63609), TextDecoder.Decode("", 61384), TextDecoder.Decode("", 60490), units.Grade & TextDecoder.Decode("", 59541))
+                                            WriteDetails = False
+                                        End If
+                                    End If
+                                End If
+                            End If
+                        Case 0
+                            PressureAt_y = BinaryResources.GetDouble(8)
+                            If IncludeInLongCalc Then
+                                If WriteDetails Then
+                                    sw.Add_SimpleEqual(TextDecoder.Decode("Kp", 63609), TextDecoder.Decode("", 61384), TextDecoder.Decode("", 60490), units.Grade & TextDecoder.Decode("", 59541))
+                                    WriteDetails = False
+                                End If
+                            End If
+
+                        Case 1
+                            'PressureAt_y remains the same
+                    End Select
+                    WriteDetails = False
+                End If
+L2:
+                HydroStatic(y) += PressureAt_y
+                DynSoilPressure(y) += PressureAt_y
+
+
+            Next
+            If IsBasementEQ >= 1 Then
+                Try
+                    For i As Integer = 0 To WaterIndex
+                        HydroStatic(i) *= BinaryResources.GetDouble(3)
+                        DynSoilPressure(i) *= BinaryResources.GetDouble(3)
+                    Next
+                Catch ex As Exception
+
+                End Try
+            End If
+        End Sub
+
+    End Class
+End Module

@@ -1,0 +1,3 @@
+Partial Friend Class SettingsForm
+
+End Class

@@ -1,0 +1,527 @@
+Partial Module SoilCodeDefaults
+
+    Partial Public Class GeneralCodeMode
+        Public Const SlotCount As Int32 = 3
+        Public Const ReferenceDepth As Int32 = 11
+        Public Const DefaultDepth As Int32 = 12
+        Public Const TiebackLimit As Int32 = 18
+
+        Public FS_ULT As Double = BinaryResources.GetDouble(9)
+        Public ModeValueK As Double = BinaryResources.GetDouble(475)
+        Public FsGeo As Double = BinaryResources.GetDouble(11)
+        Public ModeValueAa As Double = BinaryResources.GetDouble(17)
+        Public Entries As List(Of EquationModule.Equation) = New List(Of EquationModule.Equation)()
+        Public ModeValueAh As Double = BinaryResources.GetDouble(309)
+        Public ModeValueAl As Double = BinaryResources.GetDouble(309)
+        Public ModeIndexAn As Int32 = BinaryResources.GetInt(15)
+        Public Index As Int32 = -1
+        Public ModeIndexAq As Int32 = BinaryResources.GetInt(1)
+
+        Public Sub New()
+            name = ""
+            Enabled = BinaryResources.GetInt(1) <> 0
+            BaseStage = BinaryResources.GetInt(1)
+            SteelCodeIndex = BinaryResources.GetInt(1)
+            ConcCodeIndex = BinaryResources.GetInt(1)
+            MinLength = BinaryResources.GetInt(1)
+            MaxLength = BinaryResources.GetInt(1)
+            CrackCodeIndex = BinaryResources.GetInt(1)
+            Mode = BinaryResources.GetInt(1)
+            ModeIndexC = BinaryResources.GetInt(1)
+            Depth = BinaryResources.GetInt(1)
+            Locked = BinaryResources.GetInt(1) <> 0
+            Hollow = BinaryResources.GetInt(1) <> 0
+            ReDim ModeValuesO(BinaryResources.GetInt(0) - 1)
+            ReDim Labels(BinaryResources.GetInt(0) - 1)
+            ModeValuesO(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(9)
+            Labels(BinaryResources.GetInt(1)) = ""
+            MinValue = BinaryResources.GetDouble(83)
+            MaxValue = BinaryResources.GetDouble(83)
+            Active = BinaryResources.GetInt(1) <> 0
+            FS_TiebackSTR = BinaryResources.GetDouble(SteelGridCode)
+            ModeValueT = BinaryResources.GetDouble(111)
+        End Sub
+
+        Public Sub SetDefault(ByRef modes As GeneralCodeMode())
+            Dim concCode, steelCode, minLen, maxLen As Int32
+            Dim ultFactor As Double
+            Dim tiebackFactor As Double = BinaryResources.GetDouble(111)
+            ReDim Preserve modes(BinaryResources.GetInt(FactorTu) - 1)
+            Dim geoFactor, kFactor As Double
+            Dim depthValue As Int32
+            Dim enabledFlag As Boolean
+            Dim stageValue As Int32
+            Dim displayName As String = Nothing
+            For idx As Int32 = BinaryResources.GetInt(1) To modes.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                modes(idx) = New GeneralCodeMode()
+                Select Case idx
+                    Case 0
+                        displayName = TextDecoder.Decode("", 58068)
+                        concCode = BinaryResources.GetInt(0)
+                        steelCode = BinaryResources.GetInt(16)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(9)
+                        tiebackFactor = Math.Round(BinaryResources.GetDouble(4205), BinaryResources.GetInt(2))
+                        depthValue = BinaryResources.GetInt(3)
+                        enabledFlag = BinaryResources.GetInt(0) <> 0
+                        stageValue = BinaryResources.GetInt(3)
+                        Me.Locked = BinaryResources.GetInt(1) <> 0
+                        geoFactor = BinaryResources.GetDouble(897)
+                        kFactor = BinaryResources.GetDouble(9)
+                        modes(idx).MinValue = BinaryResources.GetDouble(681)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = tiebackFactor
+                        modes(idx).ModeValueT = tiebackFactor
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                        modes(idx).Index = BinaryResources.GetInt(2)
+                    Case 1
+                        displayName = TextDecoder.Decode("", 58599)
+                        concCode = BinaryResources.GetInt(FactorWl)
+                        steelCode = BinaryResources.GetInt(82)
+                        minLen = BinaryResources.GetInt(82)
+                        maxLen = BinaryResources.GetInt(81)
+                        ultFactor = BinaryResources.GetDouble(230)
+                        tiebackFactor = BinaryResources.GetDouble(111)
+                        depthValue = BinaryResources.GetInt(0)
+                        enabledFlag = BinaryResources.GetInt(1) <> 0
+                        stageValue = BinaryResources.GetInt(1)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(11)
+                        kFactor = BinaryResources.GetDouble(230)
+                        modes(idx).MinValue = BinaryResources.GetDouble(83)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = tiebackFactor
+                        modes(idx).ModeValueT = tiebackFactor
+                    Case 2
+                        displayName = TextDecoder.Decode("", 62476)
+                        concCode = BinaryResources.GetInt(FactorWl)
+                        steelCode = BinaryResources.GetInt(81)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(230)
+                        tiebackFactor = BinaryResources.GetDouble(111)
+                        depthValue = BinaryResources.GetInt(0)
+                        enabledFlag = BinaryResources.GetInt(1) <> 0
+                        stageValue = BinaryResources.GetInt(1)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(11)
+                        kFactor = BinaryResources.GetDouble(230)
+                        modes(idx).MinValue = BinaryResources.GetDouble(83)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(83)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = BinaryResources.GetDouble(SteelGridCode)
+                        modes(idx).ModeValueT = BinaryResources.GetDouble(111)
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                    Case 3
+                        displayName = TextDecoder.Decode("", 62383)
+                        concCode = BinaryResources.GetInt(17)
+                        steelCode = BinaryResources.GetInt(FactorBr)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(9)
+                        tiebackFactor = Math.Round(BinaryResources.GetDouble(4205), BinaryResources.GetInt(2))
+                        depthValue = BinaryResources.GetInt(3)
+                        enabledFlag = BinaryResources.GetInt(0) <> 0
+                        stageValue = BinaryResources.GetInt(2)
+                        Me.Locked = BinaryResources.GetInt(1) <> 0
+                        geoFactor = BinaryResources.GetDouble(897)
+                        kFactor = BinaryResources.GetDouble(9)
+                        modes(idx).MinValue = BinaryResources.GetDouble(681)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(ExcavateSlopeCode)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = tiebackFactor
+                        modes(idx).ModeValueT = tiebackFactor
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                        modes(idx).Index = BinaryResources.GetInt(2)
+                    Case 4
+                        displayName = TextDecoder.Decode("", 59066)
+                        concCode = BinaryResources.GetInt(FactorWl)
+                        steelCode = BinaryResources.GetInt(75)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(9)
+                        tiebackFactor = BinaryResources.GetDouble(155)
+                        depthValue = BinaryResources.GetInt(0)
+                        enabledFlag = BinaryResources.GetInt(1) <> 0
+                        stageValue = BinaryResources.GetInt(1)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(9)
+                        kFactor = BinaryResources.GetDouble(9)
+                        modes(idx).Hollow = BinaryResources.GetInt(0) <> 0
+                        modes(idx).ModeValuesO = New Double(BinaryResources.GetInt(15) - 1) {}
+                        modes(idx).Labels = New String(BinaryResources.GetInt(15) - 1) {}
+                        modes(idx).ModeValuesO(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(9)
+                        modes(idx).Labels(BinaryResources.GetInt(1)) = TextDecoder.Decode("", 61131)
+                        modes(idx).ModeValuesO(BinaryResources.GetInt(0)) = Math.Round(BinaryResources.GetDouble(2747), BinaryResources.GetInt(2))
+                        modes(idx).Labels(BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63414)
+                        modes(idx).ModeValuesO(BinaryResources.GetInt(3)) = Math.Round(BinaryResources.GetDouble(4199), BinaryResources.GetInt(2))
+                        modes(idx).Labels(BinaryResources.GetInt(3)) = TextDecoder.Decode("", 63316)
+                        modes(idx).ModeValuesO(BinaryResources.GetInt(2)) = Math.Round(BinaryResources.GetDouble(11), BinaryResources.GetInt(2))
+                        modes(idx).Labels(BinaryResources.GetInt(2)) = TextDecoder.Decode("", 57623)
+                        modes(idx).MinValue = BinaryResources.GetDouble(681)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(ExcavateSlopeCode)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = tiebackFactor
+                        modes(idx).ModeValueT = tiebackFactor
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                    Case 5
+                        displayName = TextDecoder.Decode("", 58745)
+                        concCode = BinaryResources.GetInt(FactorTg)
+                        steelCode = BinaryResources.GetInt(16)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(9)
+                        tiebackFactor = Math.Round(BinaryResources.GetDouble(4205), BinaryResources.GetInt(2))
+                        depthValue = BinaryResources.GetInt(3)
+                        enabledFlag = BinaryResources.GetInt(1) <> 0
+                        stageValue = BinaryResources.GetInt(3)
+                        Me.Locked = BinaryResources.GetInt(1) <> 0
+                        geoFactor = BinaryResources.GetDouble(11)
+                        kFactor = BinaryResources.GetDouble(83)
+                        modes(idx).MinValue = BinaryResources.GetDouble(83)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(83)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = BinaryResources.GetDouble(SteelGridCode)
+                        modes(idx).ModeValueT = BinaryResources.GetDouble(111)
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                    Case 12
+                        displayName = TextDecoder.Decode("", 60057)
+                        concCode = BinaryResources.GetInt(FactorTg)
+                        steelCode = BinaryResources.GetInt(72)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(83)
+                        tiebackFactor = BinaryResources.GetDouble(111)
+                        depthValue = BinaryResources.GetInt(3)
+                        enabledFlag = BinaryResources.GetInt(1) <> 0
+                        stageValue = BinaryResources.GetInt(1)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(11)
+                        kFactor = BinaryResources.GetDouble(83)
+                        modes(idx).MinValue = BinaryResources.GetDouble(83)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(83)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = BinaryResources.GetDouble(SteelGridCode)
+                        modes(idx).ModeValueT = BinaryResources.GetDouble(111)
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                        modes(idx).Index = BinaryResources.GetInt(2)
+                    Case 13
+                        displayName = TextDecoder.Decode("", 62141)
+                        concCode = BinaryResources.GetInt(72)
+                        steelCode = BinaryResources.GetInt(73)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(83)
+                        tiebackFactor = BinaryResources.GetDouble(111)
+                        depthValue = BinaryResources.GetInt(3)
+                        enabledFlag = BinaryResources.GetInt(1) <> 0
+                        stageValue = BinaryResources.GetInt(1)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(11)
+                        kFactor = BinaryResources.GetDouble(83)
+                        modes(idx).MinValue = BinaryResources.GetDouble(83)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(83)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = BinaryResources.GetDouble(SteelGridCode)
+                        modes(idx).ModeValueT = BinaryResources.GetDouble(111)
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                        modes(idx).Index = BinaryResources.GetInt(2)
+                    Case 16
+                        displayName = TextDecoder.Decode("", 61815)
+                        concCode = BinaryResources.GetInt(72)
+                        steelCode = BinaryResources.GetInt(73)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = Math.Round(BinaryResources.GetDouble(3391), BinaryResources.GetInt(2))
+                        tiebackFactor = BinaryResources.GetDouble(247)
+                        depthValue = BinaryResources.GetInt(3)
+                        enabledFlag = BinaryResources.GetInt(1) <> 0
+                        stageValue = BinaryResources.GetInt(1)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(102)
+                        kFactor = BinaryResources.GetDouble(9)
+                        modes(idx).MinValue = BinaryResources.GetDouble(9)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = BinaryResources.GetDouble(247)
+                        modes(idx).ModeValueT = BinaryResources.GetDouble(155)
+                        modes(idx).ModeIndexAq = BinaryResources.GetInt(0)
+                    Case 6
+                        displayName = TextDecoder.Decode("", 61060)
+                        concCode = BinaryResources.GetInt(3)
+                        steelCode = BinaryResources.GetInt(AremaModeCode67)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(9)
+                        tiebackFactor = Math.Round(BinaryResources.GetDouble(4205), BinaryResources.GetInt(2))
+                        depthValue = BinaryResources.GetInt(3)
+                        enabledFlag = BinaryResources.GetInt(0) <> 0
+                        stageValue = BinaryResources.GetInt(17)
+                        Me.Locked = BinaryResources.GetInt(1) <> 0
+                        geoFactor = BinaryResources.GetDouble(897)
+                        kFactor = BinaryResources.GetDouble(9)
+                        modes(idx).MinValue = BinaryResources.GetDouble(681)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(ExcavateSlopeCode)
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                        modes(idx).Index = BinaryResources.GetInt(2)
+                    Case 7
+                        displayName = TextDecoder.Decode("", 61804)
+                        concCode = BinaryResources.GetInt(FactorTg)
+                        steelCode = BinaryResources.GetInt(CanadianCaseFactorB)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(9)
+                        tiebackFactor = Math.Round(BinaryResources.GetDouble(4205), BinaryResources.GetInt(2))
+                        depthValue = BinaryResources.GetInt(3)
+                        enabledFlag = BinaryResources.GetInt(0) <> 0
+                        stageValue = BinaryResources.GetInt(19)
+                        Me.Locked = BinaryResources.GetInt(1) <> 0
+                        geoFactor = BinaryResources.GetDouble(897)
+                        kFactor = BinaryResources.GetDouble(9)
+                        modes(idx).MinValue = BinaryResources.GetDouble(681)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(ExcavateSlopeCode)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = tiebackFactor
+                        modes(idx).ModeValueT = tiebackFactor
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                        modes(idx).Index = BinaryResources.GetInt(2)
+                    Case 8
+                        displayName = TextDecoder.Decode("", 57819)
+                        concCode = BinaryResources.GetInt(AremaModeCode67)
+                        steelCode = BinaryResources.GetInt(FactorTu)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(9)
+                        tiebackFactor = Math.Round(BinaryResources.GetDouble(4205), BinaryResources.GetInt(2))
+                        depthValue = BinaryResources.GetInt(3)
+                        enabledFlag = BinaryResources.GetInt(0) <> 0
+                        stageValue = BinaryResources.GetInt(15)
+                        Me.Locked = BinaryResources.GetInt(1) <> 0
+                        geoFactor = BinaryResources.GetDouble(897)
+                        kFactor = BinaryResources.GetDouble(9)
+                        modes(idx).MinValue = BinaryResources.GetDouble(681)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(ExcavateSlopeCode)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = tiebackFactor
+                        modes(idx).ModeValueT = tiebackFactor
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                        modes(idx).Index = BinaryResources.GetInt(2)
+                    Case 9
+                        displayName = TextDecoder.Decode("", 58654)
+                        concCode = BinaryResources.GetInt(15)
+                        steelCode = BinaryResources.GetInt(16)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(9)
+                        tiebackFactor = Math.Round(BinaryResources.GetDouble(4205), BinaryResources.GetInt(2))
+                        depthValue = BinaryResources.GetInt(3)
+                        enabledFlag = BinaryResources.GetInt(0) <> 0
+                        stageValue = BinaryResources.GetInt(16)
+                        Me.Locked = BinaryResources.GetInt(1) <> 0
+                        geoFactor = BinaryResources.GetDouble(897)
+                        kFactor = BinaryResources.GetDouble(9)
+                        modes(idx).MinValue = BinaryResources.GetDouble(681)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(ExcavateSlopeCode)
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                        modes(idx).Index = BinaryResources.GetInt(2)
+                    Case 10
+                        displayName = TextDecoder.Decode("", 63327)
+                        concCode = BinaryResources.GetInt(FactorWl)
+                        steelCode = BinaryResources.GetInt(82)
+                        minLen = BinaryResources.GetInt(82)
+                        maxLen = BinaryResources.GetInt(81)
+                        ultFactor = BinaryResources.GetDouble(230)
+                        tiebackFactor = BinaryResources.GetDouble(111)
+                        depthValue = BinaryResources.GetInt(0)
+                        enabledFlag = BinaryResources.GetInt(1) <> 0
+                        stageValue = BinaryResources.GetInt(1)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(11)
+                        kFactor = BinaryResources.GetDouble(230)
+                        modes(idx).MinValue = BinaryResources.GetDouble(83)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(83)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = tiebackFactor
+                        modes(idx).ModeValueT = tiebackFactor
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(1)
+                    Case 11
+                        displayName = TextDecoder.Decode("", 60553)
+                        concCode = BinaryResources.GetInt(FactorWa)
+                        steelCode = BinaryResources.GetInt(74)
+                        minLen = BinaryResources.GetInt(74)
+                        maxLen = BinaryResources.GetInt(74)
+                        ultFactor = BinaryResources.GetDouble(102)
+                        tiebackFactor = BinaryResources.GetDouble(924)
+                        depthValue = BinaryResources.GetInt(16)
+                        enabledFlag = BinaryResources.GetInt(0) <> 0
+                        stageValue = BinaryResources.GetInt(FactorBr)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(239)
+                        kFactor = BinaryResources.GetDouble(102)
+                        modes(idx).MinValue = BinaryResources.GetDouble(ExcavateSlopeCode)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(ExcavateSlopeCode)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = tiebackFactor
+                        modes(idx).ModeValueT = tiebackFactor
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(1)
+                        SetCNCodeModeProp(modes(idx))
+                    Case 14
+                        displayName = TextDecoder.Decode("", 62498)
+                        concCode = BinaryResources.GetInt(FactorWa)
+                        steelCode = BinaryResources.GetInt(74)
+                        minLen = BinaryResources.GetInt(74)
+                        maxLen = BinaryResources.GetInt(74)
+                        ultFactor = BinaryResources.GetDouble(102)
+                        tiebackFactor = BinaryResources.GetDouble(924)
+                        depthValue = BinaryResources.GetInt(16)
+                        enabledFlag = BinaryResources.GetInt(0) <> 0
+                        stageValue = BinaryResources.GetInt(DelimiterCode)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(230)
+                        kFactor = BinaryResources.GetDouble(102)
+                        modes(idx).MinValue = BinaryResources.GetDouble(ExcavateSlopeCode)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(ExcavateSlopeCode)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = tiebackFactor
+                        modes(idx).ModeValueT = tiebackFactor
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(1)
+                        SetCNCodeModeProp(modes(idx))
+                    Case 15
+                        displayName = TextDecoder.Decode("", 61748)
+                        concCode = BinaryResources.GetInt(FactorWa)
+                        steelCode = BinaryResources.GetInt(74)
+                        minLen = BinaryResources.GetInt(74)
+                        maxLen = BinaryResources.GetInt(74)
+                        ultFactor = BinaryResources.GetDouble(102)
+                        tiebackFactor = BinaryResources.GetDouble(924)
+                        depthValue = BinaryResources.GetInt(16)
+                        enabledFlag = BinaryResources.GetInt(0) <> 0
+                        stageValue = BinaryResources.GetInt(CanadianCaseFactorA)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(CodeFiftyTwo)
+                        kFactor = BinaryResources.GetDouble(102)
+                        modes(idx).MinValue = BinaryResources.GetDouble(ExcavateSlopeCode)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(ExcavateSlopeCode)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = tiebackFactor
+                        modes(idx).ModeValueT = tiebackFactor
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(1)
+                        SetCNCodeModeProp(modes(idx))
+                    Case 18
+                        displayName = TextDecoder.Decode("", 57781)
+                        concCode = BinaryResources.GetInt(74)
+                        steelCode = BinaryResources.GetInt(79)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(83)
+                        tiebackFactor = BinaryResources.GetDouble(111)
+                        depthValue = BinaryResources.GetInt(3)
+                        enabledFlag = BinaryResources.GetInt(1) <> 0
+                        stageValue = BinaryResources.GetInt(1)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(11)
+                        kFactor = BinaryResources.GetDouble(83)
+                        modes(idx).MinValue = BinaryResources.GetDouble(83)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(83)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = BinaryResources.GetDouble(SteelGridCode)
+                        modes(idx).ModeValueT = BinaryResources.GetDouble(111)
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                        modes(idx).Index = BinaryResources.GetInt(2)
+                    Case 19
+                        displayName = TextDecoder.Decode("", 58517)
+                        concCode = BinaryResources.GetInt(75)
+                        steelCode = BinaryResources.GetInt(78)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(9)
+                        tiebackFactor = BinaryResources.GetDouble(155)
+                        depthValue = BinaryResources.GetInt(0)
+                        enabledFlag = BinaryResources.GetInt(1) <> 0
+                        stageValue = BinaryResources.GetInt(1)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(9)
+                        kFactor = BinaryResources.GetDouble(9)
+                        modes(idx).Hollow = BinaryResources.GetInt(1) <> 0
+                    Case 20
+                        displayName = TextDecoder.Decode("", 63652)
+                        concCode = BinaryResources.GetInt(76)
+                        steelCode = BinaryResources.GetInt(80)
+                        minLen = steelCode
+                        maxLen = BinaryResources.GetInt(75)
+                        ultFactor = BinaryResources.GetDouble(239)
+                        tiebackFactor = BinaryResources.GetDouble(17)
+                        depthValue = BinaryResources.GetInt(0)
+                        enabledFlag = BinaryResources.GetInt(1) <> 0
+                        stageValue = BinaryResources.GetInt(1)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(11)
+                        kFactor = BinaryResources.GetDouble(230)
+                        modes(idx).MinValue = BinaryResources.GetDouble(83)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(83)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = BinaryResources.GetDouble(SteelGridCode)
+                        modes(idx).ModeValueT = BinaryResources.GetDouble(111)
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                    Case 21
+                        displayName = TextDecoder.Decode("", 59440)
+                        concCode = BinaryResources.GetInt(76)
+                        steelCode = BinaryResources.GetInt(75)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(9)
+                        tiebackFactor = BinaryResources.GetDouble(17)
+                        depthValue = BinaryResources.GetInt(0)
+                        enabledFlag = BinaryResources.GetInt(1) <> 0
+                        stageValue = BinaryResources.GetInt(1)
+                        Me.Locked = BinaryResources.GetInt(0) <> 0
+                        geoFactor = BinaryResources.GetDouble(9)
+                        kFactor = BinaryResources.GetDouble(9)
+                        modes(idx).MinValue = BinaryResources.GetDouble(9)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(ExcavateSlopeCode)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = BinaryResources.GetDouble(247)
+                        modes(idx).ModeValueT = BinaryResources.GetDouble(155)
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                    Case 22
+                        displayName = TextDecoder.Decode("", 59391)
+                        concCode = BinaryResources.GetInt(LoadSlot43)
+                        steelCode = BinaryResources.GetInt(16)
+                        minLen = steelCode
+                        maxLen = steelCode
+                        ultFactor = BinaryResources.GetDouble(9)
+                        tiebackFactor = Math.Round(BinaryResources.GetDouble(4205), BinaryResources.GetInt(2))
+                        depthValue = BinaryResources.GetInt(3)
+                        enabledFlag = BinaryResources.GetInt(1) <> 0
+                        stageValue = BinaryResources.GetInt(3)
+                        Me.Locked = BinaryResources.GetInt(1) <> 0
+                        geoFactor = BinaryResources.GetDouble(11)
+                        kFactor = BinaryResources.GetDouble(83)
+                        modes(idx).MinValue = BinaryResources.GetDouble(83)
+                        modes(idx).MaxValue = BinaryResources.GetDouble(83)
+                        modes(idx).Active = BinaryResources.GetInt(0) <> 0
+                        modes(idx).FS_TiebackSTR = BinaryResources.GetDouble(SteelGridCode)
+                        modes(idx).ModeValueT = BinaryResources.GetDouble(111)
+                        modes(idx).ModeIndexC = BinaryResources.GetInt(0)
+                End Select
+                modes(idx).ConcCodeIndex = concCode
+                modes(idx).CrackCodeIndex = concCode
+                modes(idx).Mode = concCode
+                modes(idx).SteelCodeIndex = steelCode
+                modes(idx).MinLength = minLen
+                modes(idx).MaxLength = maxLen
+                modes(idx).Depth = depthValue
+                modes(idx).Enabled = enabledFlag
+                modes(idx).BaseStage = stageValue
+                modes(idx).FsGeo = geoFactor
+                modes(idx).FS_ULT = ultFactor
+                modes(idx).ModeValueK = kFactor
+                modes(idx).name = displayName
+                modes(idx).Locked = Me.Locked
+                modes(idx).UseServiceConcreteCode = BinaryResources.GetInt(0) <> 0
+            Next
+        End Sub
+
+    End Class
+
+End Module

@@ -1,0 +1,279 @@
+Partial Public Class SoilData
+    Inherits System.Windows.Forms.Form
+
+    Private Sub TXTgd_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTgd.Validating
+        Try
+            ValidatePositiveNumber(sender)
+
+            Dim temp = CDbl(sender.Text)
+            Dim tempgd = 2717
+
+            If SoilTypeComboBox.SelectedIndex <> 16 Then
+                If GeneralInfo.UnitSystem >= 3 Then
+                    tempgd = 113
+                    tempgd = Math.Round(tempgd * MaterialTable(0).Factor / MaterialTable(GeneralInfo.UnitSystem - 0).Factor)
+                End If
+            Else
+                tempgd = 1604
+                If GeneralInfo.UnitSystem >= 3 Then
+                    tempgd = 1048
+                    tempgd = Math.Round(tempgd * MaterialTable(0).Factor / MaterialTable(GeneralInfo.UnitSystem - 0).Factor)
+                End If
+            End If
+
+
+            If temp > tempgd Then
+                Dim msg As String = "Ðá quá mềm" & vbCr & _
+                        vbCr & "Mô đun biến dạng khối đá vôi đặc" & tempgd & vbCr & " " & GeneralInfo.Es & ": Mô đun biến dạng đá nguyên dạng" & vbCr & _
+                        vbCr & "Bạn có muốn thay đổi mô đun biến dạng hiện tại không?"
+                Dim Title As String = "Chào anh/chị"
+                If StageCount = 0 Then
+                    msg = "Too soft rock" & vbCr & _
+                        vbCr & "Intact rock modulus " & tempgd & vbCr & " " & GeneralInfo.Es & ": Deformation modulus of rock intact" & vbCr & _
+                        vbCr & "Do you want change deformative modulus" & vbCr
+                    Title = AppTitle & vbCr & vbCr & "Đá vôi hay bazan"
+                End If
+
+                Dim dr As Integer = MsgBox(msg, MsgBoxStyle.YesNo, Title)
+                If dr = DialogResult.Yes Then
+                    sender.text = tempgd
+                End If
+            End If
+        Catch ex As Exception
+            e.Cancel = True
+            Me.InputErrors.SetError(sender, ex.Message)
+        End Try
+    End Sub
+
+    Private Sub TXT_kx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTkx.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1
+        _layers(NL).ShearStiffnessX = sender.text
+
+    End Sub
+
+    Private Sub TXT_kx_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTkx.Validating
+        Try
+            ValidatePositiveNumber(sender)
+
+            'Kieu gia tri duong
+        Catch ex As Exception
+            e.Cancel = True
+            Me.InputErrors.SetError(sender, ex.Message)
+        End Try
+
+    End Sub
+    Private Sub TXT_ky_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTky.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1
+        _layers(NL).ShearStiffnessZ = sender.text
+
+    End Sub
+
+    Private Sub TXT_ky_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTky.Validating
+        Try
+            ValidatePositiveNumber(sender)
+            'Kieu gia tri duong
+        Catch ex As Exception
+            e.Cancel = True
+            Me.InputErrors.SetError(sender, ex.Message)
+        End Try
+    End Sub
+    Private Sub TXT_Eload_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTEload.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1
+        _layers(NL).ElasticModulus = sender.text
+    End Sub
+
+    Private Sub TXT_Eload_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTEload.Validating
+        Try
+            ValidatePositiveNumber(sender)
+            'Kieu gia tri duong
+        Catch ex As Exception
+            e.Cancel = True
+            Me.InputErrors.SetError(sender, ex.Message)
+        End Try
+    End Sub
+    Private Sub TXT_rEur_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTrEur.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1
+        _layers(NL).EurRatio = sender.text
+    End Sub
+
+    Private Sub TXT_Eur_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTEu.Validating, TXTrEur.Validating
+        Try
+            ValidatePositiveNumber(sender)
+            'Kieu gia tri duong
+        Catch ex As Exception
+            e.Cancel = True
+            Me.InputErrors.SetError(sender, ex.Message)
+        End Try
+    End Sub
+    Private Sub TXT_eRF_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ErfTextBox.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1
+        _layers(NL).eRF = sender.text
+    End Sub
+    Private Sub TXT_eRF_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ErfTextBox.Validating
+        'Kieu gia tri duong
+        Try
+            ValidatePositiveNumber(sender)
+            If sender.text < 9 Then
+                Throw New Exception("Hệ số an toàn ổn định thành tầng < 9")
+            End If
+        Catch ex As Exception
+            e.Cancel = True
+            Me.InputErrors.SetError(sender, ex.Message)
+        End Try
+    End Sub
+    Private Sub TXT_RF_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTRF.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1
+        _layers(NL).rF = sender.text
+    End Sub
+
+    Private Sub TXT_RF_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTRF.Validating
+        'Kieu gia tri duong
+        Try
+            ValidatePositiveNumber(sender)
+            If sender.text > 9 Then
+                Throw New Exception("Hệ số an toàn ổn định trượt > 9")
+            End If
+        Catch ex As Exception
+            e.Cancel = True
+            Me.InputErrors.SetError(sender, ex.Message)
+        End Try
+    End Sub
+    Private Sub TXT_Eu_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTEu.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1
+        _layers(NL).Eu = sender.text
+        If _layers(NL).Eu > BinaryResources.GetDouble(8) Then
+            _layers(NL).Kwu = BinaryResources.GetDouble(8)
+            InputBox13.Text = 0
+        End If
+
+    End Sub
+    Private Sub TXT_Eoed_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTEoed.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1
+        _layers(NL).Eoed = sender.text
+
+    End Sub
+    Private Sub TXT_Eoed_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTEoed.Validating
+        Try
+            ValidatePositiveNumber(sender)
+            'Kieu gia tri duong
+        Catch ex As Exception
+            e.Cancel = True
+            Me.InputErrors.SetError(sender, ex.Message)
+        End Try
+    End Sub
+    Private Sub TXT_v_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTv.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1
+        _layers(NL).PoissonRatio = sender.text
+
+    End Sub
+
+    Private Sub TXT_v_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTv.Validating
+        Try
+            ValidatePositiveNumber(sender)
+            Dim tempv = CDbl(sender.text)
+            Dim min1 = 0.17
+            Dim min2 = 0.286
+            If tempv > min1 Then
+                Dim msg As String = "IGN 73-2012 Hệ số poission không lớn quá " & min1 & ". Anh có muốn sửa lại không?"
+                Dim Title As String = "Không hợp lệ hệ số poission"
+                If StageCount = 0 Then
+                    msg = msg.Replace("IGN 73-2012 Hệ số poission không lớn quá ", "IGN 73-2012 Not too large poission ration than ").Replace(". Anh có muốn sửa lại không?", ". Do you want to correct again?")
+                    Title = Title.Replace("Không hợp lệ", "Invalid")
+                End If
+
+                Dim dr As Integer = MsgBox(msg, MsgBoxStyle.YesNo Or MsgBoxStyle.Exclamation, Title)
+                If dr = DialogResult.Yes Then
+                    sender.text = min1
+                End If
+            End If
+            If tempv < min2 Then
+                Dim msg As String = "IGN 73-2012 Hệ số poission không nhỏ quá " & min2 & ". Anh có muốn sửa lại không?"
+                Dim Title As String = "Không hợp lệ hệ số poission"
+                If StageCount = 0 Then
+                    msg = msg.Replace("IGN 73-2012 Hệ số poission không nhỏ quá ", "IGN 73-2012 Not too small poission ration than ").Replace(". Anh có muốn sửa lại không?", ". Do you want to correct again?")
+                    Title = Title.Replace("Không hợp lệ", "Invalid")
+                End If
+                Dim dr As Integer = MsgBox(msg, MsgBoxStyle.YesNo Or MsgBoxStyle.Exclamation, Title)
+                If dr = DialogResult.Yes Then
+                    sender.text = min2
+                End If
+            End If
+        Catch ex As Exception
+            e.Cancel = True
+            Me.InputErrors.SetError(sender, ex.Message)
+        End Try
+    End Sub
+    Private Sub TXT_REC_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTREC.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1 - 1
+        GetTextBox(sender, 8, False, _layers(NL).REC, False)
+    End Sub
+    Private Sub TXT_RockQT_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTRockQT.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1 - 1
+        GetTextBox(sender, 8, False, _layers(NL).RockQt, False)
+    End Sub
+    Private Sub TXT_MC_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTMC.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1 - 1
+        GetTextBox(sender, 8, False, _layers(NL).MC, False)
+    End Sub
+    Private Sub TXT_vur_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTvur.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1
+        _layers(NL).PoissonRatioUnload = sender.text
+    End Sub
+    Private Sub TXT_vur_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTvur.Validating
+        Try
+            ValidatePositiveNumber(sender)
+        Catch ex As Exception
+            e.Cancel = True
+            Me.InputErrors.SetError(sender, ex.Message)
+
+        End Try
+
+    End Sub
+    Private Sub TXT_m_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTm.Validated
+        InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
+        Dim Str = CStr(sender.Text)
+        Dim NL As Integer
+        NL = LayerListBox.SelectedIndex + 1
+        _layers(NL).ModulusExponent = sender.text
+    End Sub
+
+End Class

@@ -1,0 +1,193 @@
+Partial Module SoilSpringSetup
+    ''' <summary>
+    ''' For stage i, finds the active supports that join two different walls, rewrites their forces,
+    ''' and recomputes the toe safety factor and moments on the side chosen by the stepped-wall
+    ''' impact factor. Any exception is swallowed, so the stage keeps whatever was written before
+    ''' the failure.
+    ''' </summary>
+    Public Sub DeadManWallAdjust(ByRef i As Integer, ByRef myProject As SummaryTableBuilder.DesignSection, ByVal flag As Boolean, ByRef [MyBase] As BoringHelpers.Boring, ByRef paramsTBS As SoilCodeDefaults.SoilCodeSet, ByRef counter As Integer, ByRef b12H As Boolean, ByRef junkDbl As Double, ByRef junkStr1 As String, ByRef UseNetWater As Boolean, ByRef junkStr2 As String, ByRef b12E As Boolean, ByRef spts As List(Of EarthPressure.SoilLayer2), ByRef projModel As CountryLookup.ProjectModel)
+        'Does not consider that the toe can also be at the right side and act on a dead Man.
+        Dim a As Integer
+        Dim paramsw As Integer(), j As Integer
+        Dim junks As Double()
+        Dim Kact As Double, junkVal As Double, DrivingMoment As Double, ResistingMoment As Double
+        Dim SelfWeight As Double = 9
+        Dim ext2 As Double = 9
+        Dim WATERcase As Boolean = StageArrayUtils.UseNetWaterMethod(myProject.Walls(0).S(i), paramsTBS.Cases(0))
+        Dim IsUpStream As Boolean
+        If myProject.Walls(0).S(i).UndrainedAnalysis = 2 Then IsUpStream = True
+        ' Projects without a right wall leave every support and stage value untouched.
+        If Not myProject.UseRightWall Then Exit Sub 'only adjust effect on the left wall if the right toe is in dead space
+        Try
+            'if each of the toes or their external walls (Virtual) are within dead within the geometry of the excavation system
+            'check if Z toe is less than their covered walls or not
+
+            a = -1
+            ' paramsw holds the Supports2 indexes of the linking supports, and a ends as their
+            ' count minus one, so -1 means none.
+            For j = 0 To myProject.Supports2.Count - 1
+                If myProject.Supports2(j).IsActive(i) AndAlso (myProject.Supports2(j).WallIndex >= 0 And myProject.Supports2(j).WallIndexEnd >= 0 And myProject.Supports2(j).WallIndex <> myProject.Supports2(j).WallIndexEnd) Then
+                    a = a + 1 : ReDim Preserve paramsw(a) : paramsw(a) = j
+                End If
+            Next
+
+            If a < 0 Then Exit Sub 'no wall on that location
+
+            Dim ymaxL As Double = myProject.Walls(0).S(i).LeftSurface(myProject.Walls(0).S(i).LeftSurface.GetUpperBound(0)).Y
+            Dim yminL As Double = myProject.Walls(0).S(i).RightSurface(0).Y
+
+            Dim ymaxR As Double = myProject.Walls(1).S(i).LeftSurface(myProject.Walls(1).S(i).LeftSurface.GetUpperBound(0)).Y
+            Dim yminR As Double = myProject.Walls(1).S(i).RightSurface(0).Y
+
+            Dim UseLeft As Boolean = True
+            Dim xmlBuilder As New FormulaFormatting.FractionBuilder()
+            ' UseLeft is set by this call and alone picks the branch below.
+            Dim ImpactFactor As Double = MseCalculator.SteppedWalls_ImpactFactor(i, myProject.Walls(0).MyWall, myProject.Walls(1).MyWall, myProject.Walls(0).S(i), myProject.Walls(1).S(i), UseLeft, junkStr1, junkStr2, b12E, xmlBuilder, myProject.ProjectInfo)
+
+            If UseLeft Then
+                If b12E Then myProject.Walls(1).S(i).MyXML.Formulas.AddRange(xmlBuilder.Formulas)
+                'if the wall that has the same impactfactor as the main soil layer is found
+                If ymaxL <> yminL Then Exit Sub 'dead space width is greate for the left than the main excavation
+                ' Only the first collected support decides whether the branch runs, but each
+                ' support is still checked against ymaxL inside the loop.
+                If myProject.Supports2(paramsw(0)).Z <= ymaxL Then
+                    If Not UseNetWater Then
+                        For k = 0 To a
+                            If myProject.Supports2(paramsw(k)).Z <= ymaxL Then 'only change life to dead for walls near this wall that get into the main soil layer (so cause zero fx for this wall)
+                                If myProject.Supports2(paramsw(k)).WallIndex = 0 Then
+                                    ' Both forces restart from FxEND and are then scaled. With
+                                    ' SelfWeight 9 and FxEND 10, FxST becomes -90, and Fx becomes
+                                    ' 90 for Type 0 or -90 otherwise.
+                                    myProject.Supports2(paramsw(k)).FxST(i) = myProject.Supports2(paramsw(k)).FxEND(i)
+                                    myProject.Supports2(paramsw(k)).Fx(i) = myProject.Supports2(paramsw(k)).FxEND(i)
+
+                                    myProject.Supports2(paramsw(k)).FxST(i) *= -SelfWeight
+                                    ext2 = SelfWeight : If myProject.Supports2(paramsw(k)).Type = 0 Then ext2 = -SelfWeight
+                                    myProject.Supports2(paramsw(k)).Fx(i) *= -ext2
+                                End If
+                            End If
+                        Next
+
+                        ' This -88 survives only if a later step throws, because bn is overwritten
+                        ' with the factor below.
+                        myProject.Walls(0).S(i).bn = -88
+                        myProject.Walls(0).S(i).Use_FS_PAS = True
+                        ' junks gets one slot per RES.EL element so that Place_LineLoadQ can fill
+                        ' it before it is copied into row i of ShearLoadQl.
+                        ReDim junks(myProject.Walls(0).b.RES.EL.GetUpperBound(0))
+                        Place_LineLoadQ(i, junks, myProject.Walls(0).b, myProject.Walls(0).S(i), myProject.Water(0, i), [MyBase], ymaxL, -1, 0, myProject, paramsTBS, counter, b12H, junkDbl, junkStr1, junkStr2)
+                        GeometryHelpers.Array_TransferSingleRowToDoubleArray(junks, myProject.Walls(0).b.ShearLoadQl, i)
+
+                        Dim extmin As Double
+                        ' extmin stays 0 when ch is False.
+                        If myProject.Walls(0).S(i).ch Then extmin = New BaseResistanceCalculations.BaseResistanceCalculator().BaseResistance(i, myProject.Walls(0).S(i), myProject.Walls(0).b, myProject, [MyBase], 0, spts, paramsTBS, myProject.Walls(0).S(i).MyXML, True, myProject.Walls(0).MyWall, projModel)
+
+                        Kact = FS_Toe_MULTI_PAS_TOTAL(i, myProject.Walls(0).b, myProject.Walls(0).S(i), -1, paramsw(a), junks, ymaxL, 0, junkVal, paramsTBS.Cases(counter).F_WaterDR, paramsTBS.Cases(counter).F_WaterRES, WATERcase, myProject.Walls(0).S(i).br, myProject.Walls(0).S(i).bs, junkStr1, junkStr2, myProject.Walls(0).S(i).UseWallAxial, myProject.Walls(1).S(i).MyXML, IsUpStream, extmin, myProject.Walls(0).MyWall, myProject.ProjectInfo)
+
+                        ' br and bs are read back right after the call, so the call has to come
+                        ' before these lines.
+                        DrivingMoment = myProject.Walls(0).S(i).br
+                        For k = 0 To a 'adjusting the wall driving moment for the effect of the walls under dead space and also linking slope wall to the another bottom wall that has the same length
+                            ' Each support adds -spacing*FxST/S. With spacing 2, FxST -90 and S 3,
+                            ' that adds 60.
+                            DrivingMoment += -myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(k)).FxST(i) / myProject.Supports2(paramsw(k)).S
+                        Next
+
+                        ResistingMoment = myProject.Walls(0).S(i).bs
+
+                    Else
+
+                        DrivingMoment = myProject.Walls(0).S(i).cb + (myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(0)).Fx(i) / myProject.Supports2(paramsw(0)).S)
+                        ResistingMoment = myProject.Walls(0).S(i).bw
+
+                    End If
+
+                    Try
+                        ' The factor is resisting over driving moment, for example 120 / 60 = 2.
+                        Kact = ResistingMoment / DrivingMoment
+                    Catch ex As Exception
+                        Kact = 9999
+                    End Try
+
+                    ' bq, bn, bt and bm all receive the same factor.
+                    myProject.Walls(0).S(i).br = DrivingMoment
+                    myProject.Walls(0).S(i).bq = Kact
+                    myProject.Walls(0).S(i).bn = Kact
+                    myProject.Walls(0).S(i).bt = Kact 'has no meaning
+                    myProject.Walls(0).S(i).bm = Kact
+                    myProject.Walls(0).S(i).bl = junkVal ' has no meaning
+
+                End If
+            Else
+                If b12E Then myProject.Walls(0).S(i).MyXML.Formulas.AddRange(xmlBuilder.Formulas)
+                If ymaxR <> yminR Then Exit Sub 'dead space width is greate for the left than the main excavation
+                If myProject.Supports2(paramsw(0)).Z <= ymaxR Then
+                    If Not UseNetWater Then
+                        For k = 0 To a
+                            ' On this side only supports running from wall 0 to wall 1 are
+                            ' rewritten.
+                            If myProject.Supports2(paramsw(k)).Z <= ymaxR AndAlso (myProject.Supports2(paramsw(k)).WallIndex = 0 And myProject.Supports2(paramsw(k)).WallIndexEnd = 1) Then
+                                ' SelfWeight keeps the value 3 for the rest of the call. With FxST
+                                ' 10, FxEND becomes 30, and Fx becomes 30 for Type 0 or -30
+                                ' otherwise.
+                                SelfWeight = 3 : ext2 = SelfWeight : If myProject.Supports2(paramsw(k)).Type <> 0 Then ext2 = -SelfWeight
+                                myProject.Supports2(paramsw(k)).FxEND(i) = SelfWeight * myProject.Supports2(paramsw(k)).FxST(i)
+                                myProject.Supports2(paramsw(k)).Fx(i) = ext2 * myProject.Supports2(paramsw(k)).FxST(i)
+                            End If
+                        Next
+                        myProject.Walls(1).S(i).bn = -88
+                        myProject.Walls(1).S(i).Use_FS_PAS = True
+                        ReDim junks(myProject.Walls(0).b.RES.EL.GetUpperBound(0))
+                        ReDim junks(myProject.Walls(1).b.RES.EL.GetUpperBound(0))
+                        Place_LineLoadQ(i, junks, myProject.Walls(1).b, myProject.Walls(1).S(i), myProject.Water(1, i), [MyBase], ymaxL, 1, 1, myProject, paramsTBS, counter, b12H, junkDbl, junkStr1, junkStr2)
+                        GeometryHelpers.Array_TransferSingleRowToDoubleArray(junks, myProject.Walls(1).b.ShearLoadQl, i)
+
+                        Dim extmin As Double
+                        If myProject.Walls(0).S(i).ch Then extmin = New BaseResistanceCalculations.BaseResistanceCalculator().BaseResistance(i, myProject.Walls(1).S(i), myProject.Walls(1).b, myProject, [MyBase], 1, spts, paramsTBS, myProject.Walls(0).S(i).MyXML, True, myProject.Walls(1).MyWall, projModel)
+                        Kact = FS_Toe_MULTI_PAS_TOTAL(i, myProject.Walls(1).b, myProject.Walls(1).S(i), 1, paramsw(a), junks, ymaxR, 0, junkVal, paramsTBS.Cases(counter).F_WaterDR, paramsTBS.Cases(counter).F_WaterRES, WATERcase, myProject.Walls(1).S(i).br, myProject.Walls(1).S(i).bs, junkStr1, junkStr2, b12E, myProject.Walls(1).S(i).MyXML, IsUpStream, extmin, myProject.Walls(1).MyWall, myProject.ProjectInfo)
+
+                        DrivingMoment = myProject.Walls(1).S(i).br
+                        For k = 0 To a 'adjusting the wall driving moment for the effect of the walls under dead space and also linking slope wall to the another bottom wall that has the same length
+                            ' Here FxEND is added with a positive sign, unlike the -FxST term on
+                            ' the left side.
+                            DrivingMoment += myProject.Walls(1).MyWall.WallSpacing() * myProject.Supports2(paramsw(k)).FxEND(i) / myProject.Supports2(paramsw(k)).S
+                        Next
+                        ResistingMoment = myProject.Walls(1).S(i).bs
+                    Else
+                        DrivingMoment = myProject.Walls(0).S(i).cb + (myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(0)).Fx(i) / myProject.Supports2(paramsw(0)).S)
+                        ResistingMoment = myProject.Walls(0).S(i).bw
+                    End If
+
+                    Try
+                        Kact = ResistingMoment / DrivingMoment
+                    Catch ex As Exception
+                        Kact = 9999
+                    End Try
+                    myProject.Walls(1).S(i).br = DrivingMoment
+                    myProject.Walls(1).S(i).bq = Kact
+                    myProject.Walls(1).S(i).bn = Kact
+                    myProject.Walls(1).S(i).bt = Kact 'has no meaning
+                    myProject.Walls(1).S(i).bm = Kact
+                    myProject.Walls(1).S(i).bl = junkVal ' has no meaning
+                End If
+            End If
+        Catch ex As Exception
+
+        End Try
+    End Sub
+    ''' <summary>
+    ''' AppliedWall 1 matches only Windex 0 and AppliedWall 2 only Windex 1. Any other value applies
+    ''' the change to every wall.
+    ''' </summary>
+    Public Function SoilChangeIsApplicableToWindex(ByRef Windex As Integer, ByRef cs As SoilChangeFunctions.SoilChange) As Boolean
+        Select Case cs.AppliedWall
+            Case 1 'left
+                If Windex = 0 Then Return True Else Return False
+            Case 2 'right
+                If Windex = 1 Then Return True Else Return False
+            Case Else
+                Return True
+        End Select
+    End Function
+
+End Module

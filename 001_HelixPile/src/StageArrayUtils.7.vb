@@ -1,0 +1,380 @@
+Imports DeepEngine.ArrayTransformation.Vector
+Imports DeepEngine.GeoTechnical
+Imports DeepEngine.PlaneAndSpace
+Imports DeepEx
+Imports DeepEngine
+
+Partial Friend Module StageArrayUtils
+
+    Public Const Unit As Integer = 1
+
+    Public Sub Recheck_SupportLengths(ByRef Supports As List(Of SoilReinforcement.Support), ByRef Stages As List(Of StageListHelpers.StageSettings), ByRef MyLog As ProjectInfoHelper.ProjectInfo2, ByRef mProject As SummaryTableBuilder.DesignSection, ByRef ProjectParameters As CountryLookup.ProjectModel)
+        If Supports.Count = 0 Then Exit Sub
+        Dim SupportCount As Integer = Supports.Count - 1
+        Dim StageCount As Integer = Stages.Count - 1
+        Dim SupportCounter As Integer
+        Dim WallIndex As Integer
+        Dim WallIndexEnd As Integer
+        Dim R_Xcos As Double
+        Dim ExcavationSide As Double
+
+        Dim WallRightSTPB As Double = mProject.GetWallSection(0, ProjectParameters).RightSteppedBerm
+        Dim WallRightBermWidth As Double = mProject.GetWallSection(0, ProjectParameters).BermWidth
+        Dim WallLeftSTPB As Double
+        Dim WallLeftBermWidth As Double
+        If (mProject.GetNumberOfWalls > 0) Then
+            WallLeftSTPB = mProject.GetWallSection(1, ProjectParameters).RightSteppedBerm
+            WallLeftBermWidth = mProject.GetWallSection(1, ProjectParameters).BermWidth
+        End If
+
+        mProject.CheckEmptyTags()
+        Dim Soil_NodeCount As Integer
+        Dim SoilIndex As Integer = Stages.Item(0).RightSurface.GetUpperBound(0)
+        ExcavationSide = Stages.Item(0).RightSurface(SoilIndex).X - mProject.Walls(0).MyWall.X - WallRightBermWidth - WallRightSTPB
+
+        For SupportCounter = 0 To SupportCount Step +1
+            WallIndex = Supports.Item(SupportCounter).WallIndex
+            WallIndexEnd = Supports.Item(SupportCounter).WallIndexEnd
+            R_Xcos = Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180)
+
+            If Supports.Item(SupportCounter).WallIndex < 0 And Supports.Item(SupportCounter).WallIndexEnd < 0 Then
+                Supports.Item(SupportCounter).WallIndex = 0
+            End If
+            Soil_NodeCount = 0
+            If mProject.GetNumberOfWalls = 0 Then
+                If Not mProject.Walls(0).MyWall.UseRT_Wall = True Then
+                    If Supports.Item(SupportCounter).AutoLength(Soil_NodeCount) = True Then
+                        If mProject.Walls(0).MyWall.UseRT_Wall = True Then
+                            GoTo CheckCoordinates
+                        End If
+                        Select Case Supports(SupportCounter).Type
+                            Case Is = 0 'Walij - left wall
+                                Supports.Item(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + WallRightBermWidth + WallRightSTPB
+                                If Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) < 0.999 Then
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X
+                                End If
+
+                            Case 8, 9, 10
+                                If Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) > 0.999 Then
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X
+                                Else
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + WallRightBermWidth + WallRightSTPB
+                                End If
+                                If (mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.UseRT_Wall = True) Then
+                                    WallIndex = Supports(SupportCounter).WallIndex
+                                    Dim X1, X2 As Double
+                                    Dim Y As Double = Supports(SupportCounter).Elevation
+                                    If (mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.Type = soilType.RockLayer) Then
+                                        Y += mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.R_WgradientDepth
+                                    End If
+                                    If (GeometryHelpers.Inter_ClosedPath_Y(mProject.Walls(WallIndex).Boundary.x, mProject.Walls(WallIndex).Boundary.y, X1, X2, Y)) Then
+                                        If Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) > 0.999 Then
+                                            Supports(SupportCounter).BaseOffset = X1
+                                        Else
+                                            Supports(SupportCounter).BaseOffset = X2
+                                        End If
+                                    End If
+                                End If
+                            Case Is = 1 'Spertim Horizontal
+                                If Supports(SupportCounter).Angle > 179 And Supports(SupportCounter).Angle < 181 Then
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X
+                                Else
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + WallRightBermWidth + WallRightSTPB
+                                End If
+                                Supports(SupportCounter).Lfree = Math.Round(1 * ExcavationSide, 3)
+                            Case Is = 2 'Spertim inclined
+                                If Supports(SupportCounter).Angle > 179 And Supports(SupportCounter).Angle < 181 Then
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X
+                                Else
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + WallRightBermWidth + WallRightSTPB
+                                End If
+
+                            Case Is = 3 'Trau i anazhvesuar
+                                Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + WallRightBermWidth + WallRightSTPB
+                                Supports(SupportCounter).Lfree = Math.Round(1 * ExcavationSide, 3)
+                                If R_Xcos > 0.999 Then
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X
+                                End If
+                            Case Is = 4 'Bypasi Vertikal
+                                Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + 0.75 * (WallRightBermWidth + WallRightSTPB)
+                            Case Is = 5 'Bypasi Inklinuar
+                                Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + 0.75 * (WallRightBermWidth + WallRightSTPB)
+                        End Select
+
+                    Else
+                        Select Case Supports(SupportCounter).Type
+                            Case Is = 0 'Walij - left wall
+                                If (Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) < 0.999) Then
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X
+                                Else
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + WallRightBermWidth + WallRightSTPB
+                                End If
+                            Case 8, 9, 10
+                                If (Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) > 0.999) Then
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X
+                                Else
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + WallRightBermWidth + WallRightSTPB
+                                End If
+                                If (mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.UseRT_Wall = True) Then
+                                    WallIndex = Supports(SupportCounter).WallIndex
+                                    Dim X1, X2 As Double
+                                    Dim Y As Double = Supports(SupportCounter).Elevation
+                                    If (mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.Type = soilType.RockLayer) Then
+                                        Y += mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.R_WgradientDepth
+                                    End If
+                                    If (GeometryHelpers.Inter_ClosedPath_Y(mProject.Walls(WallIndex).Boundary.x, mProject.Walls(WallIndex).Boundary.y, X1, X2, Y) = True) Then
+                                        If Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) > 0.999 Then
+                                            Supports(SupportCounter).BaseOffset = X1
+                                        Else
+                                            Supports(SupportCounter).BaseOffset = X2
+                                        End If
+                                    End If
+                                End If
+
+                            Case Is = 1 'Spertim Horizontal
+                                If Supports(SupportCounter).Angle > 179 And Supports(SupportCounter).Angle < 181 Then
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X
+                                Else
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + WallRightBermWidth + WallRightSTPB
+                                End If
+                            Case Is = 2, 7  'Spertim inclined
+                                If Supports(SupportCounter).Angle > 179 And Supports(SupportCounter).Angle < 181 Then
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X
+                                Else
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + WallRightBermWidth + WallRightSTPB
+                                End If
+                            Case Is = 3 'Trau i anazhvesuar
+                                Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + WallRightBermWidth + WallRightSTPB
+                                If (R_Xcos > 0.999) Then
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X
+                                End If
+                            Case Is = 4 'Bypasi Vertikal
+                                Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + 0.75 * (WallRightBermWidth + WallRightSTPB)
+                            Case Is = 5 'Bypasi Inklinuar
+                                Supports(SupportCounter).BaseOffset = mProject.Walls(0).MyWall.X + 0.75 * (WallRightBermWidth + WallRightSTPB)
+                        End Select
+                    End If
+                    If mProject.Walls(0).MyWall.WallIsInclined = True Then
+                        Supports.Item(SupportCounter).BaseOffset += (mProject.Walls(0).MyWall.Top - Supports.Item(SupportCounter).Elevation) * Math.Tan(mProject.Walls(0).MyWall.BetaWall * Math.PI / 180)
+                    End If
+                End If
+            Else
+                If mProject.MyWall(Supports(SupportCounter).WallIndex).UseRT_Wall = True Then
+                    Select Case Supports(SupportCounter).Type
+                        Case 18 To 21 '<>Pali nga e anj epjeser me ngjit me rt
+                            If (mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.UseRT_Wall = True) Then
+                                WallIndex = Supports(SupportCounter).WallIndex
+                                Dim X1, X2 As Double
+                                Dim Y As Double = Supports(SupportCounter).Elevation
+                                If (mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.Type = soilType.RockLayer) Then
+                                    Y += mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.R_WgradientDepth
+                                End If
+                                If GeometryHelpers.Inter_ClosedPath_Y(mProject.Walls(WallIndex).Boundary.x, mProject.Walls(WallIndex).Boundary.y, X1, X2, Y) Then
+                                    If (Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) > 0.999) Then
+                                        Supports(SupportCounter).BaseOffset = X1
+                                    Else
+                                        Supports(SupportCounter).BaseOffset = X2
+                                    End If
+                                End If
+                            End If
+                        Case 0, 2 ' Nese eshte i anazhvesuar dhe inclined
+                            If mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.UseRT_Wall = True And mProject.Walls(Supports(SupportCounter).WallIndexEnd).MyWall.UseRT_Wall = True Then
+                                Dim IsopachElevations() As Double
+                                If GeometryHelpers.Inter_ClosedPath_MultiYatX(mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.y, mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.x, IsopachElevations, Supports(SupportCounter).Elevation, True) And IsopachElevations IsNot Nothing Then
+                                    Supports(SupportCounter).BaseOffset = GeometryHelpers.Array_FindMax(IsopachElevations)
+                                End If
+                                If GeometryHelpers.Inter_ClosedPath_MultiYatX(mProject.Walls(Supports(SupportCounter).WallIndexEnd).Boundary.y, mProject.Walls(Supports(SupportCounter).WallIndexEnd).Boundary.x, IsopachElevations, Supports(SupportCounter).Elevation, True) And IsopachElevations IsNot Nothing Then
+                                    Supports(SupportCounter).Lfree = GeometryHelpers.Array_FindMin(IsopachElevations) - Supports(SupportCounter).BaseOffset
+                                End If
+                            End If
+                    End Select
+
+                Else
+                    If (Supports.Item(SupportCounter).Type = 3 And Supports.Item(SupportCounter).IsPile = 0) Then
+                        If R_Xcos > 0.999 Then
+                            Supports(SupportCounter).BaseOffset = mProject.MyWall(Supports(SupportCounter).WallIndex).X
+                        Else
+                            If (Supports(SupportCounter).WallIndex >= 0) Then
+                                Supports(SupportCounter).BaseOffset = mProject.MyWall(Supports(SupportCounter).WallIndex).X + mProject.GetWallSection(Supports(SupportCounter).WallIndex, ProjectParameters).BermWidth
+                            End If
+                        End If
+                    ElseIf (Supports.Item(SupportCounter).Type = 2 And Supports.Item(SupportCounter).IsPile = 0) AndAlso Supports(SupportCounter).WallIndexEnd < 0 Then 'Pali 
+                        If R_Xcos > 0.999 Then
+                            Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X
+                        Else
+                            Select Case Supports(SupportCounter).WallIndex
+                                Case Is = 0
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X + WallRightBermWidth + WallRightSTPB
+                                Case Is = 1
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X + WallLeftBermWidth + WallLeftSTPB
+                            End Select
+                        End If
+                        If mProject.Walls(WallIndex).MyWall.WallIsInclined = True Then
+                            Supports.Item(SupportCounter).BaseOffset += (mProject.Walls(WallIndex).MyWall.Top - Supports.Item(SupportCounter).Elevation) * Math.Tan(mProject.Walls(WallIndex).MyWall.BetaWall * Math.PI / 180)
+                        End If
+                    Else
+                        If (Supports.Item(SupportCounter).WallIndex < 0) = 0 And Supports.Item(SupportCounter).WallIndexEnd < 0 Then
+                            Dim BermWidth As Double = mProject.GetWallSection(WallIndex, ProjectParameters).BermWidth
+                            Select Case Supports.Item(SupportCounter).Type
+                                Case Is = 0 'Walij - left wall
+                                    If Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) < 0.999 Then
+                                        Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X
+                                    Else
+                                        Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X + BermWidth + WallRightSTPB
+                                    End If
+                                Case 8, 9, 10
+                                    If (Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) > 0.999) Then
+                                        Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X
+                                    Else
+                                        Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X + WallRightBermWidth + WallRightSTPB
+                                    End If
+                                    If (mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.UseRT_Wall = True) Then
+                                        Dim X1, X2 As Double
+                                        Dim Y As Double = Supports(SupportCounter).Elevation
+                                        If (mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.Type = soilType.RockLayer) Then
+                                            Y += mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.R_WgradientDepth
+                                        End If
+                                        If (GeometryHelpers.Inter_ClosedPath_Y(mProject.Walls(WallIndex).Boundary.x, mProject.Walls(WallIndex).Boundary.y, X1, X2, Y) = True) Then
+                                            If Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) > 0.999 Then
+                                                Supports(SupportCounter).BaseOffset = X1
+                                            Else
+                                                Supports(SupportCounter).BaseOffset = X2
+                                            End If
+                                        End If
+                                    End If
+                                Case Is = 1 'Spertim Horizontal
+                                    If Math.Cos(Supports(SupportCounter).Angle * Math.PI / 180) >= 0.999 Then
+                                        Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X
+                                    Else
+                                        Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X + BermWidth + WallRightSTPB
+                                    End If
+                                Case Is = 2, 7 'Spertim Inclinuar
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X + BermWidth + WallRightSTPB
+                                Case Is = 3 'Trau i anazhvesuar
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X
+                                    If R_Xcos < 0.999 Then
+                                        Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X + BermWidth + WallRightSTPB
+                                    End If
+                                Case Is = 4 'Bypasi Vertikal
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X + 0.75 * (BermWidth + WallRightSTPB)
+                                Case Is = 5 'Bypasi Inklinuar
+                                    Supports(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X + 0.75 * (BermWidth + WallRightSTPB)
+                            End Select
+                            If mProject.Walls(WallIndex).MyWall.WallIsInclined = True Then
+                                Supports.Item(SupportCounter).BaseOffset += (mProject.Walls(WallIndex).MyWall.Top - Supports.Item(SupportCounter).Elevation) * Math.Tan(mProject.Walls(WallIndex).MyWall.BetaWall * Math.PI / 180)
+                            End If
+                        End If
+                        If (Supports.Item(SupportCounter).WallIndex < 0) = 0 And (Supports.Item(SupportCounter).WallIndexEnd < 0) = 0 And (WallIndex = WallIndexEnd) = 0 Then 'Nese menga muri i pare punon me ngjit me rightwall
+                            Dim WallLeftSTPB1 As Double = mProject.GetWallSection(WallIndex, ProjectParameters).LeftSteppedBerm
+                            Dim WallRightSTPB1 As Double = mProject.GetWallSection(Supports.Item(SupportCounter).WallIndexEnd, ProjectParameters).LeftSteppedBerm
+                            Select Case Supports(SupportCounter).Type
+                                Case Is = 0 'Walij - left wall
+                                    Supports.Item(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X
+                                    Supports.Item(SupportCounter).Lfix = 0.999
+                                    Supports.Item(SupportCounter).Lfree = mProject.Walls(Supports.Item(SupportCounter).WallIndexEnd).MyWall.X + WallRightSTPB1 - mProject.Walls(WallIndex).MyWall.X
+                                Case Is = 1, 3 'Spertim Horizontal
+                                    Supports.Item(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X + WallLeftSTPB1
+                                    Supports.Item(SupportCounter).Lfix = 0.999
+                                    Supports.Item(SupportCounter).Lfree = mProject.Walls(Supports.Item(SupportCounter).WallIndexEnd).MyWall.X - mProject.Walls(WallIndex).MyWall.X - WallLeftSTPB1
+                                Case Is = 2 'Spertim inclinuar
+                                    Supports.Item(SupportCounter).BaseOffset = mProject.Walls(WallIndex).MyWall.X + WallRightSTPB
+                                Case Is = 4 'Bypasi Vertikal
+                                Case Is = 5 'Bypasi Inklinuar
+                            End Select
+                            If mProject.Walls(WallIndex).MyWall.WallIsInclined = True And (Supports.Item(SupportCounter).Type > 2) = 0 Then
+                                Dim Addition As Double = (mProject.Walls(WallIndex).MyWall.Top - Supports.Item(SupportCounter).Elevation) * Math.Tan(mProject.Walls(WallIndex).MyWall.BetaWall * Math.PI / 180)
+                                Supports.Item(SupportCounter).BaseOffset += Addition
+                                Supports.Item(SupportCounter).Lfree = mProject.Walls(WallIndexEnd).MyWall.X - Supports.Item(SupportCounter).BaseOffset
+                            End If
+                            If mProject.Walls(WallIndexEnd).MyWall.WallIsInclined = True And (Supports.Item(SupportCounter).Type > 2) = 0 Then
+                                Dim Addition As Double = (mProject.Walls(WallIndexEnd).MyWall.Top - Supports.Item(SupportCounter).Elevation) * Math.Tan(mProject.Walls(WallIndexEnd).MyWall.BetaWall * Math.PI / 180)
+                                Supports.Item(SupportCounter).Lfree += Addition
+                            End If
+                        End If
+                        If (Supports.Item(SupportCounter).WallIndex < Supports.Item(SupportCounter).WallIndexEnd) = 0 And (Supports.Item(SupportCounter).WallIndexEnd < 0) = 0 Then
+                            Select Case Supports.Item(SupportCounter).Type
+                                Case Is = 0 'Walij - left wall
+                                    Supports.Item(SupportCounter).BaseOffset = mProject.Walls(WallIndexEnd).MyWall.X + WallLeftBermWidth
+                                    Supports.Item(SupportCounter).Lfix = 0.999
+                                    Supports.Item(SupportCounter).Lfree = mProject.Walls(WallIndexEnd).MyWall.X + WallLeftBermWidth - mProject.Walls(WallIndex).MyWall.X - WallRightBermWidth - WallRightSTPB
+                                Case Is = 1 'Spertim Horizontal
+                                    Supports.Item(SupportCounter).BaseOffset = mProject.Walls(WallIndexEnd).MyWall.X
+                                    Supports.Item(SupportCounter).Lfix = 0.999
+                                    Supports.Item(SupportCounter).Lfree = mProject.Walls(WallIndexEnd).MyWall.X - mProject.Walls(WallIndex).MyWall.X - WallRightBermWidth - WallRightSTPB
+                                Case Is = 2 'Spertim inclinuar
+                                    Supports.Item(SupportCounter).BaseOffset = mProject.Walls(WallIndexEnd).MyWall.X
+                                Case Is = 3 'Spertim rrethor
+                                    Supports.Item(SupportCounter).BaseOffset = mProject.Walls(WallIndexEnd).MyWall.X
+                                    Supports.Item(SupportCounter).Lfix = 0.999
+                                    Supports.Item(SupportCounter).Lfree = mProject.Walls(WallIndexEnd).MyWall.X - mProject.Walls(WallIndex).MyWall.X - WallRightBermWidth - WallRightSTPB
+                                    If mProject.Walls(Supports(SupportCounter).WallIndex).MyWall.UseRT_Wall = True And mProject.Walls(Supports(SupportCounter).WallIndexEnd).MyWall.UseRT_Wall = True Then
+                                        Dim IsopachElevations() As Double
+                                        If GeometryHelpers.Inter_ClosedPath_MultiYatX(mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.x, mProject.Walls(Supports(SupportCounter).WallIndex).Boundary.y, IsopachElevations, Supports(SupportCounter).Elevation, True) And IsopachElevations IsNot Nothing Then
+                                            Supports(SupportCounter).BaseOffset = GeometryHelpers.Array_FindMax(IsopachElevations)
+                                        End If
+                                        If GeometryHelpers.Inter_ClosedPath_MultiYatX(mProject.Walls(Supports(SupportCounter).WallIndexEnd).Boundary.x, mProject.Walls(Supports(SupportCounter).WallIndexEnd).Boundary.y, IsopachElevations, Supports(SupportCounter).Elevation, True) And IsopachElevations IsNot Nothing Then
+                                            Supports(SupportCounter).Lfree = GeometryHelpers.Array_FindMin(IsopachElevations) - Supports(SupportCounter).BaseOffset
+                                        End If
+                                    End If
+                                Case Is = 4 'Bypasi Vertikal
+                                Case Is = 5 'Bypasi Inklinuar
+                                Case Is = 6 'Dioga
+                                Case Is = 7 'Spertim inclinuar sipas stapit
+                            End Select
+                            If (mProject.Walls(WallIndexEnd).MyWall.WallIsInclined = True And (Supports.Item(SupportCounter).Type > 2) = 0) Then
+                                Dim Addition As Double = (mProject.Walls(WallIndexEnd).MyWall.Top - Supports.Item(SupportCounter).Elevation) * Math.Tan(mProject.Walls(WallIndexEnd).MyWall.BetaWall * Math.PI / 180)
+                                Supports.Item(SupportCounter).BaseOffset += Addition
+                                Supports.Item(SupportCounter).Lfree += Addition
+                            End If
+                            If (mProject.Walls(WallIndex).MyWall.WallIsInclined = True And (Supports.Item(SupportCounter).Type > 2) = 0) Then
+                                Dim Addition As Double = (mProject.Walls(WallIndex).MyWall.Top - Supports.Item(SupportCounter).Elevation) * Math.Tan(mProject.Walls(WallIndex).MyWall.BetaWall * Math.PI / 180)
+                                Supports.Item(SupportCounter).Lfree += -Addition
+                            End If
+                        End If
+                    End If
+                End If
+            End If
+
+CheckCoordinates:
+            'Check For Slave Wall Elements
+            BeamDrawing.CheckSupportCoordinatesWithSlaveWallElements(Supports(SupportCounter), mProject.Anchors, ProjectParameters.Walls)
+            'Check for Rock layer between soldier piles when a cut block excavation is selected
+            CheckSupportCoordinatesForSoldierPileCut(Supports(SupportCounter), mProject, ProjectParameters)
+            Try
+                If (Supports(SupportCounter).Type = supportType.Sp Or Supports(SupportCounter).Type = supportType.Raker) AndAlso (Supports(SupportCounter).IsConnectedToHeelBlock = True And (Supports(SupportCounter).HeelBlockConnectionIndex < 0) = 0) Then
+                    mProject.FootingList(Supports(SupportCounter).HeelBlockConnectionIndex).ConnectRakerSupportToHeelBlock(Supports(SupportCounter), mProject.ProjectInfo)
+                End If
+            Catch ex As Exception
+                Supports(SupportCounter).IsConnectedToHeelBlock = False
+                Supports(SupportCounter).HeelBlockConnectionIndex = 0
+            End Try
+        Next
+        mProject.CheckSupportElementCoordinates()
+    End Sub
+
+    Public Sub CopyStageSurfaceRightSideToLeft(ByRef Stages As List(Of StageListHelpers.StageSettings), ByRef StagesLeftSide As List(Of StageListHelpers.StageSettings))
+
+        For StageCounter As Integer = 0 To Stages.Count - 1
+            Copy_Surface(Stages.Item(StageCounter).RightSurface, StagesLeftSide.Item(StageCounter).LeftSurface)
+        Next
+
+    End Sub
+    Public Sub CopyStageSurfaceLeftSideToRight(ByRef Stages As List(Of StageListHelpers.StageSettings), ByRef StagesLeftSide As List(Of StageListHelpers.StageSettings))
+
+        For StageCounter As Integer = 0 To Stages.Count - 1
+            Copy_Surface(Stages.Item(StageCounter).LeftSurface, StagesLeftSide.Item(StageCounter).RightSurface)
+        Next
+
+
+    End Sub
+    Public Sub PassLeftZSideWaterToRightZexc(ByRef Stages As List(Of StageListHelpers.StageSettings), ByRef StagesLeftSide As List(Of StageListHelpers.StageSettings))
+
+        For StageCounter As Integer = 0 To Stages.Count - 1
+            StagesLeftSide.Item(StageCounter).WaterData.Zexc = Stages.Item(StageCounter).WaterData.Z
+            StagesLeftSide.Item(StageCounter).UseDifferentCenterWaterEL = False
+        Next
+
+
+    End Sub
+
+End Module

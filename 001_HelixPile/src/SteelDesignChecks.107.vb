@@ -1,0 +1,5 @@
+Imports System.Math
+
+Partial Module SteelDesignChecks
+
+End Module

@@ -1,0 +1,3 @@
+Partial Module SteelDesignChecks
+
+End Module

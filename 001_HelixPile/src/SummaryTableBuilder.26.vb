@@ -1,0 +1,231 @@
+Imports System.Xml
+
+Partial Module SummaryTableBuilder
+
+    Public Const ModeNone As Integer = 0
+
+    Public Sub GetFromXML(ByRef aStr As String)
+        UnitConversions.IsCalculated = False
+        'first read all ProjectRelated Data...
+
+
+        Dim list As XmlNodeList
+        Dim aNode As XmlNode
+        Dim Oldversion As String = ""
+        list = ReturnXmlNodeList(aStr, SS.GeneralInfo, SS.TagGeneralInfo,
+                                Oldversion)
+        Dim aOldversion As Double
+        If Oldversion <> "" Then aOldversion = GetApplicationVersionToDouble(Oldversion)
+
+        Project3D.SptRecords.Clear()
+        Project3D.LoadTestRecords = Nothing
+        Project3D.GFRP_Materials.Clear()
+
+        Dim DefaultTorqueFactors As TorqueFactorProfile
+        SptAnalysis.Analysis = New SPT_Bearing_Analysis(GeneralInfo())
+        CodeTables.PileHandler = New FactorTable
+        Call New CriterionSettings().SetDefaultCriteria(PileSettlementCriteria, Project3D.GeneralInfo.UnitSystem)
+        DefaultTorqueFactors = New TorqueFactorProfile
+        DefaultTorqueFactors.SetDefault(CodeTables.TorqueFactorProfiles, Project3D.GeneralInfo)
+        For Each aNode In list
+            For k As Integer = 0 To aNode.ChildNodes.Count - 1
+                Select Case aNode.ChildNodes(k).LocalName
+                    Case SS.GeneralInfo
+                        ProjectInfoFromXML(aNode.ChildNodes(k).ChildNodes(0), Project3D.GeneralInfo)
+                    Case SS.SoilsAndBorings, SS.Borings
+                        Boring.ReadBoringsFromXML(aNode.ChildNodes(k), Project3D.Borings)
+                    Case SS.Piles
+                        Call ReadHelicalSectionsFromXML(aNode.ChildNodes(k), Project3D.ExtraSettings)
+                    Case SS.NonHelicalSections
+                        Call ReadNonHelicalSectionsFromXML(aNode.ChildNodes(k), Project3D.NonHelicalSections)
+                    Case SS.Soils
+                        Call ReadSoilsFromXML(aNode.ChildNodes(k), Project3D.Sleeves)
+                    Case SS.TimeHist
+                        Call ReadTimeHistoriesFromXML(aNode.ChildNodes(k))
+                    Case SS.DeckSections
+                        Call ReadDeckSectionsFromXML(aNode.ChildNodes(k), DeckSections.sections)
+                    Case SS.Concrete
+                        Call MaterialsFromXML(aNode.ChildNodes(k), Project3D.Concrete)
+
+                    Case SS.RebarSteel
+                        Call MaterialsFromXML(aNode.ChildNodes(k), Project3D.RebarSteel)
+                        If Not Project3D.RebarSteel Is Nothing Then
+                            For i As Integer = 0 To Project3D.RebarSteel.GetUpperBound(0)
+                                If Project3D.RebarSteel(i).eru = MaterialUnitsSystem.Imperial Then Project3D.RebarSteel(i).eru = MaterialUnitsSystem.JuniorMetric
+                            Next
+                        End If
+
+                    Case SS.Materials
+                        Call MaterialsFromXML(aNode.ChildNodes(k), Project3D.Steel)
+                        If Not Project3D.Steel Is Nothing Then
+                            For i As Integer = 0 To Project3D.Steel.GetUpperBound(0)
+                                If Project3D.Steel(i).eru = MaterialUnitsSystem.Imperial Then Project3D.Steel(i).eru = MaterialUnitsSystem.JuniorMetric
+                            Next
+                        End If
+
+                    Case SS.Timber
+                        Call MaterialsFromXML(aNode.ChildNodes(k), Project3D.StructuralMaterials)
+                    Case SS.GFRP_Materials
+                        Call Laminate.ReadMaterialsFromXML(aNode.ChildNodes, Project3D.GFRP_Materials)
+
+                    Case SS.DesignSections
+                        Call ReadAllDesignSectionsFromXML(aNode.ChildNodes(k), Project3D.DesignSections)
+                    Case SetTagSectionBoringProps
+                        DesignSections(0).ReadAllSPTrecords(aNode.ChildNodes(k))
+                    Case SetTagSectionBoringCPTProps
+                        DesignSections(0).ReadAllCPTrecords(aNode.ChildNodes(k))
+                    Case SetTagSectionBoringDCPTProps
+                        DesignSections(0).ReadAllDCPrecords(aNode.ChildNodes(k))
+                    Case SS.SPTbearingPile
+                        Call SptAnalysis.Analysis.ReadFromXML(aNode.ChildNodes(k))
+                    Case SS.PileSettlementCriteria
+                        Call New CriterionSettings().ReadPileSettlementAcceptanceFromXML(aNode.ChildNodes(k), PileSettlementCriteria)
+                    Case "ReportTemplate"
+                        FRM_Reports.defaultTemplate = New ReportTemplate
+                        FRM_Reports.defaultTemplate.readXML(aNode.ChildNodes(k))
+                        FRM_Reports.defaultTemplateInitialized = True
+                    Case SS.LoadTestRecords
+                        DesignSections(0).ReadAllLoadTestRecords(aNode.ChildNodes(k), Project3D)
+                    Case SS.LateralLoadTestRecords
+                        DesignSections(0).ReadAllLateralLoadTestRecords(aNode.ChildNodes(k), Project3D)
+                    Case SS.TorqueFactors
+                        DefaultTorqueFactors.ReadInstallationFactorsFromXML(aNode.ChildNodes(k), CodeTables.TorqueFactorProfiles)
+                    Case SS.SoilAxialResistances
+                        CodeTables.PileHandler = New FactorTable
+                        CodeTables.PileHandler.ReadFromXML(aNode.ChildNodes(k))
+                    Case SS.PileAnalysisProfile
+                        AnalysisProfile.ReadProfilesFromXML(aNode.ChildNodes(k), PileAnalysisProfiles)
+                    Case SS.Port_Facility
+                        Project3D.ReadToXML(aNode.ChildNodes(k).ChildNodes)
+
+                End Select
+            Next
+        Next
+        SetUpAllDefaultRebars(Project3D.Rebars,
+                              Project3D.GeneralInfo, Project3D)
+        ResetDefaultMaterialsIfRequired(GeneralInfo().UnitSystem, Project3D)
+
+        If Project3D.GFRP_Materials Is Nothing Then
+            Laminate.SetStandardMaterials(Project3D.GFRP_Materials,
+                                             Project3D.GeneralInfo.UnitSystem)
+        Else
+            If Project3D.GFRP_Materials.Count = 0 Then Laminate.SetStandardMaterials(Project3D.GFRP_Materials,
+                                             Project3D.GeneralInfo.UnitSystem)
+        End If
+        If NonHelicalSections().Count = 0 Then NonHelicalSections().Add(New CircularConcreteSection(PileType.PSC))
+        If PileAnalysisProfiles.Count = 0 Then Call New AnalysisProfile(GeneralInfo()).SetDefaultProfiles(PileAnalysisProfiles, Project3D.GeneralInfo)
+
+        For Each section As DesignSection In DesignSections()
+            For Each aH As PileRenderer In section.Anchors3
+                If aH.IsHelical Then
+                    section.UpdateAllPlatePositions(True)
+                End If
+            Next
+        Next
+        CheckASloadCombOldVersion(aOldversion)
+
+    End Sub
+
+    Public Sub GetSoilsAndBoringsFromXML(ByRef aFileName As String, ByRef aProject As ProjectModel, Optional ByRef AddSoilsAndBoirngsToExistings As Boolean = True, Optional bMoveToGroundSurface As Boolean = False)
+        '1- get project:
+        '2- get all borings and add them to the bottom of the existing ones
+        '3- get all soils and add them to the bottom of the existing soils
+
+        UnitConversions.IsCalculated = False
+        Dim list As XmlNodeList
+        Dim aNode As XmlNode
+        Dim Oldversion As String = ""
+        list = ReturnXmlNodeList(aFileName, SS.SoilsAndBorings, SS.TagSoils_Borings, Oldversion)
+        If Oldversion <> "" Then Call GetApplicationVersionToDouble(Oldversion)
+        Dim Sec As ProjectInfo2 = Nothing
+        Dim aBorings As List(Of Boring) = New List(Of Boring)
+        Dim aSoils As List(Of SoilLayer2) = New List(Of SoilLayer2)
+
+        For Each aNode In list
+            For k As Integer = 0 To aNode.ChildNodes.Count - 1
+                Select Case aNode.ChildNodes(k).LocalName
+                    Case SS.GeneralInfo
+                        ProjectInfoFromXML(aNode.ChildNodes(k).ChildNodes(0), Sec)
+                    Case SS.SoilsAndBorings, SS.Borings
+                        Boring.ReadBoringsFromXML(aNode.ChildNodes(k), aBorings)
+                    Case SS.Soils
+                        Call ReadSoilsFromXML(aNode.ChildNodes(k), aSoils)
+                End Select
+            Next
+        Next
+
+        'add new to old:
+        If aProject.GeneralInfo.UnitSystem <> Sec.UnitSystem Then
+            Dim aConv As UnitConversion = DetermineUnitConvertor(Sec.UnitSystem, aProject.GeneralInfo.UnitSystem)
+
+            For Each [aS] In aSoils
+                If Not [aS] Is Nothing Then Call ModifyUnits_Soil([aS], aConv, True)
+            Next
+
+            For Each [aS] In aBorings
+                If Not [aS] Is Nothing Then Call [aS].ModifyUnits(aConv, True)
+            Next
+
+        End If
+
+        If bMoveToGroundSurface Then
+            Dim dEL As Double
+            Try
+                dEL = aProject.Borings(1).Layers(1).EL - aBorings(1).Layers(1).EL
+                Move_Borings(aBorings, MaterialUnitsSystem.Imperial, dEL)
+            Catch ex As Exception
+            End Try
+        End If
+
+        If AddSoilsAndBoirngsToExistings Then
+            Boring.CopyList(aBorings, aProject.Borings, True)
+            SoilLayer2.CopyArray(aSoils, aProject.Sleeves, True, True)
+            SoilLayer2.TagCounter = SoilLayer2.GetMaxTagCounter(aProject.Sleeves)
+            Dim lastBoring As Integer = aProject.Borings.Count - 1
+            For Each aSec As DesignSection In aProject.DesignSections
+                aSec.BoringIndex = Math.Min(aSec.BoringIndex, lastBoring)
+                aSec.SurfaceLines.Clear()
+                aSec.UseCustomLineMode = False
+            Next
+            Exit Sub
+        End If
+
+        Dim tagOffset As Integer = aProject.Sleeves.Count - 1
+        For i As Integer = 1 To aSoils.Count - 1
+            aSoils(i).TAG = SoilLayer2.GetNextTag()
+        Next
+        aProject.Sleeves.AddRange(aSoils)
+
+        For i As Integer = 1 To aBorings.Count - 1
+            For m As Integer = 1 To aBorings(i).Layers.Count - 1
+                aBorings(i).Layers(m).TAG += tagOffset
+            Next
+            aProject.Borings.Add(aBorings(i).Clone(True, True))
+
+        Next
+
+    End Sub
+
+    Public Sub writeDeckSectionsToXml(ByRef text As XmlWriter, ByRef lists As List(Of DeckSection), ByRef tagStartElement As String)
+
+        text.WriteStartElement(tagStartElement)
+        text.WriteAttributeString(SS.TagDeckSection, tagStartElement)
+        Dim nType As Integer = -1
+
+        If Not lists Is Nothing Then
+            nType = lists.Count
+
+            text.WriteElementString(SS.TagDeckSectionCount, nType)
+
+            For ii As Integer = 0 To nType - 1
+                With lists(ii)
+                    .WriteToXML(text, ii)
+                End With
+            Next
+        Else
+            text.WriteElementString(SS.TagDeckSectionCount, nType)
+        End If
+        text.WriteEndElement()
+
+    End Sub
+End Module

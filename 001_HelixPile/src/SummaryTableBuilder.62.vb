@@ -1,0 +1,72 @@
+Partial Module SummaryTableBuilder
+    Partial Public Class DesignSection
+
+#Region "Warning Generator"
+
+
+        Public Function Water1D_ZeroPressureWarning(ByRef Str As String) As List(Of Integer)
+
+
+            Dim Z_Pr_Sel As List(Of Integer) = Water1D_ZeroPressureWarning()
+
+            If Z_Pr_Sel.Count > 1 Then
+                Str = ("در مراحل ۱" & vbNewLine)
+                Str = Str & ("عرض رودخانه دارای نقاطی است که سطح آب زیرزمینی روی سطح زمین می باشد" & vbNewLine)
+
+                For Each item In Z_Pr_Sel
+                    Str = Str & item & ": "
+                Next
+
+                Str = CBool(Str = ("در مراحل ۱" & vbNewLine & "عرض رودخانه دارای نقاطی است که سطح آب زیرزمینی روی سطح زمین می باشد" & vbNewLine))
+
+            End If
+
+            Return Z_Pr_Sel
+
+        End Function
+
+        Public Function Water1D_ZeroPressureWarning() As List(Of Integer)
+
+            Dim Z_Pr_SEL As New List(Of Integer)
+            For i = 1 To GetNumberOfStages()
+
+                For j = 1 To GetNumberOfWalls()
+
+                    If Me.Walls.Item(j).Stages(i).GroundWater.Mode = enuWATER.POINTS Then
+
+                        Dim El As Double = Me.Walls.Item(j).Stages(i).GroundWater.Z
+                        Dim El2 As Double = Me.Walls.Item(j).Stages(i).GroundWater.a
+
+                        For k = 1 To Me.Walls.Item(j).Settings.Nd
+                            If Me.Walls.Item(j).Settings.RES.EL(k) < El Then
+                                If Me.Walls.Item(j).Settings.o(k, i) = KernelWaterType.PLANE_GW Then
+                                    If Z_Pr_SEL.Contains(i) Then Exit For
+                                    Z_Pr_SEL.Add(i)
+                                    Exit For
+                                End If
+                            End If
+
+                            If Me.Walls.Item(j).Settings.RES.EL(k) < El2 Then
+                                If Me.Walls.Item(j).Settings.p(k, i) = KernelWaterType.PLANE_GW Then
+                                    If Z_Pr_SEL.Contains(i) Then Exit For
+                                    Z_Pr_SEL.Add(i)
+                                    Exit For
+                                End If
+                            End If
+                        Next
+
+                    End If
+
+                Next
+
+            Next
+
+            Return Z_Pr_SEL
+
+        End Function
+
+#End Region
+
+    End Class
+
+End Module

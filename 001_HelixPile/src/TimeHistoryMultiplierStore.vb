@@ -1,0 +1,6 @@
+Module TimeHistoryMultiplierStore
+
+    Public TimeHistoryMultipliers As New List(Of HelixPile.timeHistoryMultiplier)
+
+
+End Module

@@ -1,0 +1,584 @@
+''' <summary>
+''' DEEP FND MODULE
+''' </summary>
+Partial Module UnitConversions
+
+#Region "UNITS_MODIFICATION"
+
+    Public Sub ModifyUnitsNew(iu0 As Integer, iu As Integer, ByRef utot As UnitConversion(), ModifyValues As Boolean,
+                              ByRef foundation As DesignSection(), Optional ByVal InformUser As Boolean = True)
+
+        'Module CHANGE UNITS
+        'iunits: 0 is British and 1 is SI
+        'updates the values to new unit values
+
+        Dim MyUnit As UnitConversion
+
+        Dim numstr As Integer
+        Dim i, n As Integer
+
+        MyUnit = DetermineUnitConvertor(utot(iu0), utot(iu))
+
+
+        'tiebacks
+        Try
+            numstr = Project3D.bk.GetUpperBound(0)
+            For i = 0 To numstr
+                ModifyUnits_Tieback(Project3D.bk(i), MyUnit, ModifyValues)
+
+            Next
+        Catch ex As Exception
+
+        End Try
+
+        'soils
+        Try
+            numstr = Project3D.by.Count - 1
+            For i = 0 To numstr
+                ModifyUnits_Soil(Project3D.by(i), MyUnit, ModifyValues)
+
+            Next
+        Catch ex As Exception
+
+        End Try
+
+
+        'borings
+        Try
+            numstr = Project3D.Borings.Count - 1
+            For i = 0 To numstr
+
+                Try
+                    ModifyUnits_Layers(Project3D.Borings(i), MyUnit, ModifyValues)
+
+                Catch ex As Exception
+
+                End Try
+
+
+            Next
+
+        Catch ex As Exception
+
+        End Try
+
+        'helicalPiles
+        Try
+            numstr = HelicalAnchors.GetUpperBound(0)
+            For i = 0 To numstr
+
+                HelicalAnchors(i).ModifyUnits(MyUnit, ModifyValues)
+            Next
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            For Each pil As PileFinModule.PileFinConfiguration In Project3D.PileFinConfigs
+
+                pil.ModifyUnits(MyUnit.D, ModifyValues, MyUnit.i)
+            Next
+        Catch ex As Exception
+
+        End Try
+
+
+        Try
+            numstr = NonHelicalSections.Count
+            For i = 1 To numstr
+
+                NonHelicalSections(i - 1).ModifyUnits(MyUnit, ModifyValues)
+            Next
+
+        Catch ex As Exception
+
+        End Try
+
+
+
+        'load test records
+        Try
+            numstr = Project3D.ei.Count - 1
+            For i = 0 To numstr
+
+                Project3D.ei(i).ModifyUnits(MyUnit, ModifyValues)
+            Next
+        Catch ex As Exception
+
+        End Try
+
+
+        Dim foundationub = foundation.GetUpperBound(0)
+        For n = 0 To foundationub
+
+            'modify stages and wall loads and reassign permissible 
+
+            Dim stages = foundation(n).Stages()
+            ModifyUnits_Stage(stages, MyUnit, ModifyValues)
+
+            Try
+                For Each ftg In foundation(n).Footings
+                    ftg.modifyunits(MyUnit, ModifyValues, foundation(n))
+                Next
+            Catch ex As Exception
+
+            End Try
+
+            Try
+                For Each pctr In foundation(n).Anchors3
+                    pctr.ModifyUnits(MyUnit, ModifyValues, foundation(n))
+                Next
+            Catch ex As Exception
+
+            End Try
+
+            Try
+                For Each S As CylinderDrawings.PileRenderer In foundation(n).Anchors3
+
+
+                    S.Pile.GeneratePlatePositions(True, Project3D.co)
+
+                    foundation(n).UpdateAllPlatePositions(True)
+                Next
+
+            Catch ex As Exception
+
+            End Try
+
+
+            Try
+                numstr = foundation(n).Surcharges.Count - 1
+                For i = 0 To numstr
+                    foundation(n).Surcharges(i).ModifyUnits(MyUnit, ModifyValues)
+                Next
+
+            Catch ex As Exception
+
+            End Try
+
+            Try
+                numstr = foundation(n).LineLoads.Count - 1
+                For i = 0 To numstr
+                    ModifyUnits_LineLoads(foundation(n).LineLoads(i), MyUnit, ModifyValues, foundation(n))
+
+                Next
+            Catch ex As Exception
+
+            End Try
+
+
+            Try
+                ModifyUnits_GroundWater(foundation(n).Water(), MyUnit, ModifyValues, foundation(n))
+            Catch ex As Exception
+
+            End Try
+
+            Try
+                If foundation(n).AlternateSurfaceLines IsNot Nothing Then
+                    numstr = foundation(n).AlternateSurfaceLines.Count - 1
+                    For i = 0 To numstr
+
+                        foundation(n).AlternateSurfaceLines(i).ModifyUnits(MyUnit, ModifyValues)
+                    Next
+                End If
+
+            Catch ex As Exception
+
+            End Try
+
+            'update flownets
+            Dim nstages = foundation(n).Stages.Count - 1
+
+
+            For ns = 0 To nstages
+                If foundation(n).Stages(ns).ck = True And foundation(n).Stages(ns).IsCalculated = True Then
+
+                    Try
+
+                        ModifyUnits_FlowNet(foundation(n).Stages(ns).ReferenceFactors, MyUnit, ModifyValues)
+
+
+                    Catch ex As Exception
+
+                    End Try
+
+                End If
+            Next
+
+            foundation(n).IsCalculated = False
+
+            Dim nst = foundation(n).GetNumberOfStages()
+            For i = 0 To nst
+                foundation(n).Stages(i).IsCalculated = False
+
+            Next
+
+            foundation(n).Geometry.UnitSystem = iu + 1
+            foundation(n).ProjectInfo.UnitSystem = iu + 1
+
+            If foundation(n).Geometry.UnitSystem >= 2 Then
+                foundation(n).GroundProfile.ab = BinaryResources.GetDouble(11)
+                foundation(n).GroundProfile.ac = BinaryResources.GetDouble(9)
+                foundation(n).GroundProfile.w = BinaryResources.GetDouble(11)
+                foundation(n).GroundProfile.x = BinaryResources.GetDouble(9)
+            Else
+                foundation(n).GroundProfile.ab = 0.3
+                foundation(n).GroundProfile.ac = BinaryResources.GetDouble(60)
+                foundation(n).GroundProfile.w = 0.3
+                foundation(n).GroundProfile.x = BinaryResources.GetDouble(60)
+            End If
+            foundation(n).Geometry.UnitSystem = iu + 1
+
+
+            ModifyUnits_ProjectInfo(foundation(n).Geometry, MyUnit, ModifyValues)
+            ModifyUnits_ProjectInfo(foundation(n).ProjectInfo, MyUnit, ModifyValues)
+
+            ResetProjectInfo(foundation(n).Geometry, foundation(n).Geometry.UnitSystem)
+            ResetProjectInfo(foundation(n).ProjectInfo, foundation(n).Geometry.UnitSystem)
+            foundation(n).Geometry = foundation(n).ProjectInfo
+
+
+            foundation(n).GroundProfile.Xmin = foundation(n).ProjectInfo.Left
+            foundation(n).GroundProfile.Xmax = foundation(n).ProjectInfo.Right
+            foundation(n).GroundProfile.Ymax = foundation(n).ProjectInfo.Top
+            foundation(n).GroundProfile.Ymin = foundation(n).ProjectInfo.Bottom
+
+            foundation(n).GroundProfile.aj = "Wall Properties " & foundation(n).Geometry.Panel & "(midspan)"
+            foundation(n).GroundProfile.ak = "Wall Properties " & foundation(n).Geometry.Panel & "(midspan)"
+
+            stages = foundation(n).Stages()
+            Recheck_StagesDeepFND(stages, foundation(n).ProjectInfo, foundation(n), Project3D)
+
+
+            SetDefaultGlobal(foundation(n).GroundProfile, foundation(0).Geometry)
+
+            Try
+                If foundation(n).SurfaceLines IsNot Nothing Then
+                    numstr = foundation(n).SurfaceLines.Count - 1
+                    For i = 0 To numstr
+                        foundation(n).SurfaceLines(i).ModifyUnits(MyUnit, ModifyValues)
+                    Next
+                End If
+
+            Catch ex As Exception
+
+            End Try
+
+
+        Next
+
+
+        ''Update the other forms with the new units
+        ModifyUnits_Materials(Project3D.Concrete, MyUnit, ModifyValues)
+        ModifyUnits_Materials(Project3D.Steel, MyUnit, ModifyValues)
+        ModifyUnits_Materials(Project3D.RebarSteel, MyUnit, ModifyValues)
+        ModifyUnits_Materials(Project3D.bv, MyUnit, ModifyValues)
+        ModifyUnits_Materials(Project3D.bu, MyUnit, ModifyValues)
+
+
+        Project3D.GeneralInfo = foundation(0).ProjectInfo
+        ResetProjectInfo(GeneralInfo(), iu + 1)
+
+        Try
+            SptAnalysis.Analysis.ModifyUnits(MyUnit)
+
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If Project3D.ca IsNot Nothing Then
+                numstr = Project3D.ca.Count - 1
+                For i = 0 To numstr
+                    Project3D.ca(i).ConvertUnits(MyUnit, ModifyValues)
+                Next
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Dim j As Integer
+        Dim ubound As Integer
+
+        Try
+            If LoadTestRecords() IsNot Nothing Then
+                ubound = LoadTestRecords.GetUpperBound(0)
+                For j = 0 To ubound
+                    LoadTestRecords(j).ModifyUnits(MyUnit, ModifyValues)
+                Next
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If LoadTestRecordsLat() IsNot Nothing Then
+                ubound = LoadTestRecordsLat.GetUpperBound(0)
+                For j = 0 To ubound
+                    LoadTestRecordsLat(j).ModifyUnits(MyUnit, ModifyValues)
+                Next
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            If CodeTables.TorqueFactorProfiles IsNot Nothing Then
+                ubound = CodeTables.TorqueFactorProfiles.GetUpperBound(0)
+                For j = 0 To ubound
+                    CodeTables.TorqueFactorProfiles(j).ModifyUnits(MyUnit, ModifyValues)
+                Next
+            End If
+        Catch ex As Exception
+
+        End Try
+
+
+        Dim ans As Boolean = False
+        Dim mystr As String
+
+
+        If iu = 0 Then
+            'construct message string"
+            mystr = "Would you like to recode the units to British?"
+
+            If InformUser Then
+                If MsgBox(mystr, vbYesNo, "CRACK WIDTH MODIFICATION") = vbYes Then
+                    ans = True
+                Else
+                    ans = False
+                End If
+            End If
+
+            If ans = True Then
+                'loop through walls in each foundation and modify their crack width
+                For n = 0 To foundation.GetUpperBound(0)
+                    For workingWall As Integer = 0 To foundation(n).GetNumberOfWalls
+
+                        foundation(n).Walls(workingWall).c.g = BinaryResources.GetDouble(1737)
+
+
+                    Next
+                Next
+
+            End If
+
+        ElseIf iu0 = 0 And iu >= 1 Then
+            'construct message string"
+            mystr = "Would you like to scale the onvenctional material design Crack width to 0.3 mm? " &
+                    "You can always modify it if this value is not representative of your case."
+
+            If InformUser Then
+                If MsgBox(mystr, vbYesNo, "CRACK WIDTH MODIFICATION") = vbYes Then
+                    ans = True
+                Else
+                    ans = False
+                End If
+            End If
+
+            If ans = True Then
+
+
+                'loop through walls in each foundation and modify their crack width
+                For n = 0 To foundation.GetUpperBound(0)
+                    For workingWall As Integer = 0 To foundation(n).GetNumberOfWalls
+                        foundation(n).Walls(workingWall).c.g = 0.3 * MaterialTable(1).Gravity / MaterialTable(iu).Gravity
+                    Next
+                Next
+
+            End If
+
+        End If
+
+
+        For Each gte In Project3D.GeoTextiles
+            gte.ModifyUnits_Geotextile(MyUnit, ModifyValues)
+        Next
+
+
+        For Each SC In Project3D.StoneColumnSections
+            SC.ModifyUnits(MyUnit, ModifyValues)
+        Next
+    End Sub
+
+    Public Sub ModifyUnits_Tieback(ByRef tie As Calculations.Tieback, myunit As UnitConversion, ModifyValues As Boolean)
+
+
+        With tie
+
+            .Dfix *= myunit.Dx
+            .Dinternal *= myunit.Dx
+            .Dstrand *= myunit.Dx
+            .Afree *= myunit.CrossSectionArea
+            .Astrand *= myunit.CrossSectionArea
+            .Afix *= myunit.CrossSectionArea
+            .Ixx *= myunit.Dx ^ 4
+            .Sxx *= myunit.EnergyFactor
+            .Efix *= myunit.E
+            .Efree *= myunit.E
+            .ConcreteStrength *= myunit.DensityFactor
+            .YieldStrength *= myunit.DensityFactor
+            .Pressure *= myunit.PressureRatio
+            .Clim1 *= myunit.SectionModulus
+            .Clim2 *= myunit.SectionModulus
+            .Fall *= myunit.PoissonRatio
+            .FallGEO *= myunit.PoissonRatio
+            .Fmax *= myunit.PoissonRatio
+            .FmaxGEO *= myunit.PoissonRatio
+
+            If ModifyValues Then
+                .Dfix = Math.Round(.Dfix, myunit.i)
+                .Dinternal = Math.Round(.Dinternal, myunit.i)
+                .Dstrand = Math.Round(.Dstrand, myunit.i)
+                .Afree = Math.Round(.Afree, myunit.m + 2)
+                .Astrand = Math.Round(.Astrand, myunit.m)
+                .Afix = Math.Round(.Afix, myunit.m)
+                .Ixx = Math.Round(.Ixx, myunit.r + 2)
+                .Sxx = Math.Round(.Sxx, myunit.s + 2)
+                .Efix = Math.Round(.Efix, myunit.l)
+                .Efree = Math.Round(.Efree, myunit.l)
+                .ConcreteStrength = Math.Round(.ConcreteStrength, myunit.n)
+                .YieldStrength = Math.Round(.YieldStrength, myunit.n)
+                .Pressure = Math.Round(.Pressure, 2)
+                .Clim1 = Math.Round(.Clim1, myunit.o)
+                .Clim2 = Math.Round(.Clim2, myunit.o)
+                .Fall = Math.Round(.Fall, myunit.rF)
+                .FallGEO = Math.Round(.FallGEO, myunit.rF)
+                .Fmax = Math.Round(.Fmax, myunit.rF)
+                .FmaxGEO = Math.Round(.FmaxGEO, myunit.rF)
+            End If
+
+        End With
+
+
+    End Sub
+
+    Public Sub ModifyUnits_LineLoads(ByRef wl As LineLoads.LineLoad, myunit As UnitConversion, ModifyValues As Boolean, ByRef foundation As DesignSection)
+        Dim nstg As Integer
+        Dim j As Integer
+        nstg = foundation.GetNumberOfStages
+
+        With wl
+
+            For j = 0 To nstg
+
+                .PxLoads(j) *= (myunit.PoissonRatio / myunit.LengthFactor)
+                .PzLoads(j) *= (myunit.PoissonRatio / myunit.LengthFactor)
+                .ZPositions(j) *= (myunit.LengthFactor)
+            Next
+            .XPosition *= (myunit.LengthFactor)
+
+
+            If ModifyValues Then
+                For j = 0 To nstg
+
+                    .PxLoads(j) = Math.Round(.PxLoads(j), 2)
+                    .PzLoads(j) = Math.Round(.PzLoads(j), 2)
+                    .ZPositions(j) = Math.Round(.ZPositions(j), myunit.Decimals + 1)
+                Next
+                .XPosition = Math.Round(.XPosition, myunit.Decimals)
+
+            End If
+
+        End With
+    End Sub
+
+
+    Public Sub ModifyUnits_Layers(ByRef BR As BoringHelpers.Boring, ByVal myunit As UnitConversion, ModifyValues As Boolean)
+
+        Dim numb As Integer
+        Dim i As Integer
+
+        numb = BR.Nlayers()
+
+        BR.X *= myunit.LengthFactor
+        BR.Y *= myunit.LengthFactor
+        BR.Z *= myunit.LengthFactor
+
+        For i = 1 To numb
+            BR.Layers(i).EL *= myunit.LengthFactor
+        Next
+
+        If ModifyValues Then
+
+            For i = 1 To numb
+                BR.Layers(i).EL = Math.Round(BR.EL(i), 2)
+            Next
+            BR.X = Math.Round(BR.X, 2)
+            BR.Y = Math.Round(BR.Y, 2)
+            BR.Z = Math.Round(BR.Z, 2)
+        End If
+
+    End Sub
+
+
+    Public Sub ModifyUnits_FlowNet(ByRef fna As FlowBoundaryHelpers.FlowNode(,), ByVal myunit As UnitConversion, ModifyValues As Boolean)
+
+        Dim numbN As Integer
+        Dim numbA As Integer
+
+        Dim i As Integer
+        Dim j As Integer
+
+        numbN = UBound(fna, 1)
+        numbA = UBound(fna, 2)
+
+        For i = 0 To numbN
+            For j = 0 To numbA
+
+                fna(i, j).H *= myunit.LengthFactor
+                fna(i, j).Cohesion *= myunit.LengthFactor
+                fna(i, j).Azimuth *= myunit.LengthFactor
+                fna(i, j).Cross *= myunit.SectionModulus
+                fna(i, j).kx *= myunit.Dx
+                fna(i, j).ky *= myunit.Dx
+                fna(i, j).X *= myunit.LengthFactor
+                fna(i, j).Y *= myunit.LengthFactor
+
+            Next
+        Next
+
+        If ModifyValues Then
+
+            For i = 0 To numbN
+                For j = 0 To numbA
+                    fna(i, j).H = Math.Round(fna(i, j).H, myunit.Decimals)
+                    fna(i, j).Cohesion = Math.Round(fna(i, j).Cohesion, myunit.Decimals)
+                    fna(i, j).Azimuth = Math.Round(fna(i, j).Azimuth, myunit.Decimals)
+                    fna(i, j).Cross = Math.Round(fna(i, j).Cross, myunit.o)
+                    fna(i, j).kx = Math.Round(fna(i, j).kx, 20)
+                    fna(i, j).ky = Math.Round(fna(i, j).ky, 20)
+                Next
+            Next
+
+
+        End If
+
+
+    End Sub
+
+#End Region
+
+#Region "UNITWORKS"
+    Public Sub ModifyUnits_ProjectInfo(ByRef prf As ProjectInfoHelper.ProjectInfo2, ByVal myunit As UnitConversion, ModifyValues As Boolean)
+        With prf
+
+            .Left *= myunit.LengthFactor
+            .Right *= myunit.LengthFactor
+            .Top *= myunit.LengthFactor
+            .Bottom *= myunit.LengthFactor
+
+            If ModifyValues Then
+                .Left = Math.Round(.Left, 2)
+                .Right = Math.Round(.Right, 2)
+                .Top = Math.Round(.Top, 2)
+                .Bottom = Math.Round(.Bottom, 2)
+
+            End If
+
+        End With
+    End Sub
+#End Region
+
+
+End Module

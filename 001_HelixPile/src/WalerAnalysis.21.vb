@@ -1,0 +1,577 @@
+Partial Module WalerAnalysis
+    Partial Public Class Waler
+
+        Public Const FixityFree As Integer = 0
+        Public Const ConnectionOffset As Integer = -4
+
+        Public Overloads Sub AdjustAxial(ByRef waleind As Integer, ByRef StartSpace As Integer, ByRef EndSpace As Integer, ByRef addaxialperbay As Double)
+            Dim i As Integer
+            For i = StartSpace To EndSpace
+                Results.RES(waleind).PJ(i) += addaxialperbay
+                Results.RES(waleind).PI(i) += addaxialperbay
+            Next
+            For i = StartSpace To EndSpace
+                Results.RES(waleind).PJ(i) = Math.Max(Results.RES(waleind).PJ(i), ep.XW)
+                Results.RES(waleind).PI(i) = Math.Max(Results.RES(waleind).PI(i), ep.XW)
+            Next
+        End Sub
+
+        Public Overloads Function Return_EI(ByRef Project As CountryLookup.ProjectModel) As Double
+
+            Return Return_EI(Project.GeneralInfo, Project)
+
+        End Function
+
+        Public Overloads Function Return_E(ByRef Project As CountryLookup.ProjectModel) As Double
+
+            Return Return_E(Project.GeneralInfo, Project)
+
+        End Function
+
+        Public Overloads Function Return_I(ByRef Project As CountryLookup.ProjectModel) As Double
+
+            Return Return_I(Project.GeneralInfo, Project)
+
+        End Function
+
+        Public Overloads Function Return_EI(ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Project As CountryLookup.ProjectModel) As Double
+
+            Select Case WalerSectionType
+
+                Case ag.CONCRETESECTION
+                    Return Project.Connectors2(WL_Index).ReturnEI(GeneralInfo)
+                Case ag.STEELSECTION
+                    Return WaleSectionModule.WaleSection_EI(Project.DesignLoads(WL_Index), GeneralInfo, Project)
+                Case ag.TIMBERSECTION
+                    Return Project.Bearings(WL_Index).ReturnEI(GeneralInfo, Project.StructuralMaterials)
+            End Select
+
+
+        End Function
+
+        Public Overloads Function Return_E(ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Project As CountryLookup.ProjectModel) As Double
+
+            Select Case WalerSectionType
+
+                Case ag.CONCRETESECTION
+                    Return Project.Connectors2(WL_Index).ReturnE(GeneralInfo)
+                Case ag.STEELSECTION
+                    Return WaleSectionModule.WaleSection_E(Project.DesignLoads(WL_Index), GeneralInfo, Project)
+                Case ag.TIMBERSECTION
+                    Return Project.Bearings(WL_Index).ReturnE(GeneralInfo, Project.StructuralMaterials)
+
+            End Select
+
+
+        End Function
+
+        Public Overloads Function Return_EA(ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Project As CountryLookup.ProjectModel) As Double
+
+            Select Case WalerSectionType
+
+                Case ag.CONCRETESECTION
+                    Return Project.Hangers(WL_Index).MainStrutSection.BM.A * Project.Hangers(WL_Index).MainStrutSection.BM.E * GeneralInfo.Ratio
+                Case ag.STEELSECTION
+                    Return WaleSectionModule.WaleSection_EA(Project.DesignLoads(WL_Index), GeneralInfo, Project)
+                Case ag.TIMBERSECTION
+                    Return Project.Bearings(WL_Index).Area * Project.StructuralMaterials(Project.Bearings(WL_Index).TimbMatIndex).E * GeneralInfo.Ratio
+
+            End Select
+
+
+        End Function
+
+        Public Overloads Function Return_I(ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef Project As CountryLookup.ProjectModel) As Double
+
+            Select Case WalerSectionType
+
+                Case ag.CONCRETESECTION
+                    Return Project.Connectors2(WL_Index).ReturnI(GeneralInfo)
+                Case ag.STEELSECTION
+                    Return WaleSectionModule.WaleSection_I(Project.DesignLoads(WL_Index), GeneralInfo)
+                Case ag.TIMBERSECTION
+                    Return Project.Bearings(WL_Index).ReturnIxx() * GeneralInfo.Span ^ 4
+
+            End Select
+
+
+        End Function
+
+        Public Shared Sub DeleteItemsConnectedToWaleIndex(ByRef WaleIndex As Integer, ByRef Anchors As List(Of AnchorModule2.Anchor), ByRef STRUTs As List(Of StrutHelpers.Strut), ByVal ReDefine As Boolean, ByRef Project As CountryLookup.ProjectModel)
+
+            Dim WaleTag As String = Project.Walers(WaleIndex).Tag
+
+            If Anchors IsNot Nothing Then
+
+                For v = Anchors.Count - 1 To 0 Step -1
+
+                    If Not Anchors(v).ConnectToBracingLineStart() AndAlso (Anchors(v).UseWale1() And Anchors(v).StartWalerTag = WaleTag) Then
+                        AnchorModule2.Delete_Anchor3D(Anchors, v, False)
+
+                    ElseIf Not Anchors(v).ConnectToBracingLineEND() AndAlso (Anchors(v).UseWale2() And Anchors(v).EndWalerTag = WaleTag) Then
+                        AnchorModule2.Delete_Anchor3D(Anchors, v, False)
+
+                    End If
+
+                Next
+
+            End If
+DOIT:       If STRUTs IsNot Nothing Then
+
+                For i = STRUTs.Count - 1 To 0 Step -1
+
+                    If STRUTs(i).GENERALTYPE < 2 AndAlso (STRUTs(i).UseWaleN1 And STRUTs(i).WL1_TAG = WaleTag) Then
+
+                        StrutHelpers.Delete_Strut3D(STRUTs, i, False, Project, ReDefine)
+                        GoTo DOIT
+
+                    ElseIf STRUTs(i).GENERALTYPE = 0 AndAlso (STRUTs(i).UseWaleN2 And STRUTs(i).WL2_TAG = WaleTag) Then
+                        StrutHelpers.Delete_Strut3D(STRUTs, i, False, Project, ReDefine)
+
+                        GoTo DOIT
+
+                    End If
+
+
+                Next
+            End If
+
+            DeleteStrutsNotConnectedToStrutsAtEndOrStart(Project.Struts)
+            Project.SetStrut3DwalerIndexFromTags(Project.Struts)
+            Project.SetAnchor3DWalerindexesFromTags(Project.Anchors, False)
+            If ReDefine Then ConnectionLayout.ConnectionRegenerator.RegenAll(False, Project)
+
+        End Sub
+
+        Public Shared Sub DeleteStrutsNotConnectedToStrutsAtEndOrStart(ByRef Alls As List(Of StrutHelpers.Strut))
+            If Alls.Count = 0 Then Exit Sub
+            For i = Alls.Count - 1 To 0 Step -1
+                Select Case Alls(i).GENERALTYPE
+                    Case 3  'Strut to strut start
+                        If StrutHelpers.Strut.ReturnIndexFromTag(Alls, Alls(i).EndConnectionItemTag) < 0 Then
+                            Alls.RemoveAt(i)
+                        End If
+                    Case 2
+                        If StrutHelpers.Strut.ReturnIndexFromTag(Alls, Alls(i).EndConnectionItemTag) < 0 Then
+                            Alls.RemoveAt(i)
+                        ElseIf StrutHelpers.Strut.ReturnIndexFromTag(Alls, Alls(i).StartConnectionItemTag) < 0 Then
+                            Alls.RemoveAt(i)
+                        End If
+                End Select
+
+            Next i
+        End Sub
+
+        Public Shared Sub DeleteStrutsNotConnectedToStrutsAtEndOrStart(ByRef Alls As List(Of StrutHelpers.Strut), ByRef ConnTypeStrutsAtEnd As Integer)
+            If Alls.Count = 0 Then Exit Sub
+            For i = Alls.Count - 1 To 0 Step -1
+                If Alls(i).GENERALTYPE <> ConnTypeStrutsAtEnd Then Continue For
+                Select Case Alls(i).GENERALTYPE
+                    Case 3  'Strut to strut start
+                        If StrutHelpers.Strut.ReturnIndexFromTag(Alls, Alls(i).EndConnectionItemTag) < 0 Then
+                            Alls.RemoveAt(i)
+                        End If
+                    Case 2
+                        If StrutHelpers.Strut.ReturnIndexFromTag(Alls, Alls(i).EndConnectionItemTag) < 0 Then
+                            Alls.RemoveAt(i)
+                        ElseIf StrutHelpers.Strut.ReturnIndexFromTag(Alls, Alls(i).StartConnectionItemTag) < 0 Then
+                            Alls.RemoveAt(i)
+                        End If
+                End Select
+
+            Next i
+        End Sub
+
+        Public Shared Sub Delete_WaleSegment3D(ByRef Alls As List(Of Waler), ByRef WaleIndex As Integer, ByVal ReDefine As Boolean, ByRef Project As CountryLookup.ProjectModel, Optional ByVal SetAnchorsAfter As Boolean = True)
+            Dim max As Integer
+            Try
+                max = Alls.Count - 1
+            Catch ex As Exception
+                max = -1
+            End Try
+
+            If max < 0 Then Exit Sub
+            If WaleIndex < 0 Then Exit Sub
+
+
+            Dim WaleTag As String = Alls(WaleIndex).Tag
+            Alls.RemoveAt(WaleIndex)
+            SetWalersConnectedToWalerIndexFree(Alls, WaleIndex, WaleTag, Project)
+
+            If SetAnchorsAfter Then Project.SetStrutAnchorIndexesFromTags()
+        End Sub
+
+
+        Public Shared Sub SetWalersConnectedToWalerIndexFree(ByRef walers As List(Of Waler), ByRef WaleIndex As Integer, ByRef WaleTagThatWasRemoved As String, ByRef Project As CountryLookup.ProjectModel)
+            If walers Is Nothing Then Exit Sub
+            If walers.Count = 0 Then Exit Sub
+
+            If WaleTagThatWasRemoved <> "" Then
+                Project.SetWaleSegmentIndexesFromTags(walers, False)
+                Project.DisconnectExtendedWalersMatchedToWaleTag(walers, WaleTagThatWasRemoved)
+            Else
+
+                For i = 0 To walers.Count - 1
+                    If walers(i).StartWalerIndex = WaleIndex Then
+                        walers(i).StartWalerIndex = -1
+                    ElseIf walers(i).StartWalerIndex > WaleIndex Then
+                        walers(i).StartWalerIndex -= 1
+                    Else
+                        'leave
+                    End If
+                    If walers(i).EndWalerIndex = WaleIndex Then
+                        walers(i).EndWalerIndex = -1
+                    ElseIf walers(i).EndWalerIndex > WaleIndex Then
+                        walers(i).EndWalerIndex -= 1
+                    Else
+                        'leave
+                    End If
+                Next
+            End If
+
+        End Sub
+
+        Public Sub RemoveItemsAttachedToWaler(ByRef waleind As Integer,
+                                                     ByRef SegmentArray As List(Of Waler),
+                                                     ByRef NodeIndex As Integer,
+                                                     ByRef HOLES As List(Of NodeTools.Node),
+                                                     ByRef SLOTS As List(Of GeometryHelpers.NodeWithLayers),
+                                                     ByRef WALLS As List(Of WallModel.WallPerimeter),
+                                                     ByRef Project As CountryLookup.ProjectModel)
+            Dim MyStrutValues() As Double
+            Dim MyStrutFlags() As Integer
+            Dim MyStrutTypes() As Integer
+            Dim MyStrutIndexes() As Integer
+            Dim ArrayBase As Integer = 0
+            Dim stridx As Integer
+            Dim SLength As Double = ReturnLength(HOLES, SLOTS, WALLS, Project.Walers, True)
+
+            While (1)
+                MyStrutValues = Nothing
+                MyStrutFlags = Nothing
+                MyStrutTypes = Nothing
+                MyStrutIndexes = Nothing
+                PositionStrutArrays(Project.Struts, ArrayBase, MyStrutValues, MyStrutFlags, MyStrutTypes, NodeIndex, MyStrutIndexes, True, HOLES, SLOTS, WALLS, SegmentArray, True)
+                Dim str As Integer
+                If MyStrutValues IsNot Nothing Then
+                    For str = 0 To MyStrutValues.GetUpperBound(0)
+                        stridx = MyStrutIndexes(str)
+
+                        StrutHelpers.Delete_Strut3D(Project.Struts, stridx, False, Project, True)
+                        GoTo StartStruts
+                    Next str
+                End If
+                Exit While
+StartStruts:
+            End While
+StartAnchors:
+            While (1)
+                MyStrutValues = Nothing
+                MyStrutFlags = Nothing
+                MyStrutTypes = Nothing
+                MyStrutIndexes = Nothing
+                PositionAnchorArrays(Project.Anchors, ArrayBase, MyStrutValues, MyStrutFlags, MyStrutTypes, NodeIndex, MyStrutIndexes, SLength, True, HOLES, SLOTS, WALLS, Project.Walers, True)
+
+                If MyStrutValues IsNot Nothing Then
+                    For str = 0 To MyStrutValues.GetUpperBound(0)
+                        stridx = MyStrutIndexes(str)
+
+                        AnchorModule2.Delete_Anchor3D(Project.Anchors, stridx, True)
+                        GoTo StartAnchors
+                    Next
+                    For Each w As Waler In SegmentArray
+                        If w.ExtendEndToWalerTag = Me.Tag Then
+                            w.ExtendEndToWalerTag = ""
+                            w.ExtendWalerEndType = 0
+                        End If
+                        If w.ExtendStartToWalerTag = Me.Tag Then
+                            w.ExtendStartToWalerTag = ""
+                            w.ExtendWalerStartType = 0
+                        End If
+                    Next
+                End If
+                Exit While
+            End While
+
+        End Sub
+
+        Public Sub RemoveInadequateItemsWalersConnectedToNode(ByRef nind As Integer, ByRef SegmentArray As List(Of Waler), ByRef Connn2Y As Boolean, ByRef HOLES As List(Of NodeTools.Node), ByRef SLOTS As List(Of GeometryHelpers.NodeWithLayers), ByRef WALLS As List(Of WallModel.WallPerimeter), ByRef Project As CountryLookup.ProjectModel)
+            If SegmentArray Is Nothing Then Exit Sub
+
+            For i = 0 To SegmentArray.Count - 1
+
+
+                If SegmentArray(i).IsConnectedToNode(nind, Connn2Y) Then
+                    SegmentArray(i).RemoveInadequateItems(i, HOLES, SLOTS, WALLS, Project)
+                End If
+
+            Next
+            Project.UpdateWaleSegmentsInModel()
+        End Sub
+
+        Public Sub RemoveInadequateItems(ByRef waleind As Integer, ByRef HOLES As List(Of NodeTools.Node), ByRef SLOTS As List(Of GeometryHelpers.NodeWithLayers), ByRef WALLS As List(Of WallModel.WallPerimeter), ByRef Project As CountryLookup.ProjectModel)
+            Dim MyStrutValues() As Double
+            Dim MyStrutFlags() As Integer
+            Dim MyStrutTypes() As Integer
+            Dim MyStrutIndexes() As Integer
+            Dim ArrayBase As Integer = 0
+            Dim stridx As Integer
+            Dim SLength As Double = ReturnLength(HOLES, SLOTS, WALLS, Project.Walers, True)
+
+            While (1)
+                MyStrutValues = Nothing
+                MyStrutFlags = Nothing
+                MyStrutTypes = Nothing
+                MyStrutIndexes = Nothing
+                PositionStrutArrays(Project.Struts, ArrayBase, MyStrutValues, MyStrutFlags, MyStrutTypes, waleind, MyStrutIndexes, True, HOLES, SLOTS, WALLS, Project.Walers, True)
+                PositionAnchorArrays(Project.Anchors, ArrayBase, MyStrutValues, MyStrutFlags, MyStrutTypes, waleind, MyStrutIndexes, SLength, True, HOLES, SLOTS, WALLS, Project.Walers, True)
+
+                If MyStrutValues IsNot Nothing Then
+                    For str = 0 To MyStrutValues.GetUpperBound(0)
+                        If MyStrutValues(str) < XW Or MyStrutValues(str) > SLength Then
+                            stridx = MyStrutIndexes(str)
+
+                            Select Case MyStrutFlags(str)
+                                Case 0
+                                    StrutHelpers.Delete_Strut3D(Project.Struts, stridx, False, Project, True)
+                                    GoTo StartStruts
+                                Case 1
+
+                                    AnchorModule2.Delete_Anchor3D(Project.Anchors, stridx, True)
+                                    GoTo StartAnchors
+                            End Select
+
+
+                        End If
+                    Next str
+                End If
+                Exit While
+StartStruts:
+                Continue While
+StartAnchors:
+            End While
+
+        End Sub
+
+        Public Function IsConnectedToNode(ByRef num As Integer, ByRef Connn2Y As Boolean) As Boolean
+            If StartNodeId() = num And IsVar1() = Connn2Y Then Return True
+            If EndNodeId() = num And IsVar2() = Connn2Y Then Return True
+        End Function
+
+        Public Function IsConnectedToWallSegment(ByRef WallSegIndex As Integer, ByRef WP_Index As Integer) As Boolean
+            If Me.WP_Index = WP_Index And Me.WS_Index = WallSegIndex Then
+                IsConnectedToWallSegment = True
+            End If
+        End Function
+        Public Function IsConnectedToWallPerimeter(ByRef WP_Index As Integer) As Boolean
+            If Me.WP_Index = WP_Index Then
+                IsConnectedToWallPerimeter = True
+            End If
+        End Function
+
+
+        Public Sub ResetWalerNodesForDeletedNodes(ByRef NodeIndex As Integer, ByRef IsY As Boolean, ByRef walerSegments As List(Of Waler))
+            If walerSegments Is Nothing Then Exit Sub
+
+            For i = 0 To walerSegments.Count - 1
+                walerSegments(i).ResetWalerNodesForDeletedNode(NodeIndex, IsY)
+            Next
+
+        End Sub
+
+        Public Sub ResetWalerNodesForDeletedNode(ByRef NodeIndex As Integer, ByRef IsY As Boolean)
+            If IsVar1() = IsY Then
+                If StartNodeId() > NodeIndex Then
+                    StartPT.NodeIndex -= 1
+                End If
+            End If
+            If IsVar2() = IsY Then
+                If EndNodeId() > NodeIndex Then
+                    EndPT.NodeIndex -= 1
+                End If
+            End If
+
+        End Sub
+
+        Public Function ListConnectedToNodeIndex(ByRef WaleSegments() As Waler, ByRef nodeIndex As Integer) As List(Of Integer)
+            ListConnectedToNodeIndex = New List(Of Integer)
+            If WaleSegments Is Nothing Then Exit Function
+            For i = 0 To WaleSegments.GetUpperBound(0)
+
+                If WaleSegments(i).StartNodeId() = nodeIndex Or WaleSegments(i).EndNodeId() = nodeIndex Then
+                    ListConnectedToNodeIndex.Add(i)
+                End If
+
+            Next
+        End Function
+
+        Public Function ListConnectedToNodeIndex(ByRef WaleSegments() As Waler, ByRef nodeIndex As Integer, ByRef WalerSectionType As Integer) As List(Of Integer)
+            ListConnectedToNodeIndex = New List(Of Integer)
+            If WaleSegments Is Nothing Then Exit Function
+            For i = 0 To WaleSegments.GetUpperBound(0)
+
+                If WaleSegments(i).StartNodeId() = nodeIndex Or WaleSegments(i).EndNodeId() = nodeIndex Then
+                    If WaleSegments(i).WalerSectionType = WalerSectionType Then
+                        ListConnectedToNodeIndex.Add(i)
+                    End If
+                End If
+
+            Next
+        End Function
+
+        Public Overloads Sub PerformCapacityChecks(ByRef waleind As Integer,
+                                                ByRef GeneralInfo As SummaryTableBuilder.DesignSection,
+                                                ByRef Project As CountryLookup.ProjectModel, ByVal DoWaleDesign As Boolean,
+                                                Optional RunWaleIndexes As List(Of Boolean) = Nothing)
+            If WalerSectionType = ag.STEELSECTION Then
+                PerformCapacityChecks(waleind, GeneralInfo, Project.DesignLoads(WL_Index), Project, DoWaleDesign, RunWaleIndexes)
+            Else
+                PerformCapacityChecks(waleind, GeneralInfo, Nothing, Project, DoWaleDesign, RunWaleIndexes)
+            End If
+            SetMaximumStressChecks()
+
+        End Sub
+
+        Public Overloads Sub PerformCapacityChecks(ByRef waleind As Integer, ByRef GeneralInfo As SummaryTableBuilder.DesignSection, ByRef MainSection As WaleSectionModule.WaleSection, ByRef Project As CountryLookup.ProjectModel, ByVal DoWaleDesign As Boolean, Optional RunWaleIndexes As List(Of Boolean) = Nothing)
+            Dim fs As Double = XZ
+            Dim smi As Integer 'Steel material Index, for corresponding '.i' in RES array
+            Dim q2 As Integer
+            If RunWaleIndexes Is Nothing Then
+                For smi = 0 To IsActive.GetUpperBound(0)
+                    If IsActive(smi) Then
+                        Select Case WalerSectionType
+                            Case ag.CONCRETESECTION
+                                PerformCapacityHYDwaleChecks(waleind, GeneralInfo, Project.Connectors2(WL_Index), smi, Project, DoWaleDesign)
+                            Case ag.STEELSECTION
+                                If MainSection.Type = 0 Then
+                                    PerformCapacityChecks(waleind, GeneralInfo, MainSection, smi, Project, DoWaleDesign)
+                                Else
+                                    fs = GetFS_Structural(smi, GeneralInfo)
+                                    PerformCapacityCheckConcrete(smi, MainSection, Project.Concrete, Project.RebarSteel, GeneralInfo, SlabDesign.MaterialCodes(GeneralInfo.ConcCodeIndex), fs)
+                                End If
+                            Case ag.TIMBERSECTION
+                                PerformCapacityChecksTimber(waleind, GeneralInfo, Project.Bearings(WL_Index), smi, Project, DoWaleDesign)
+                        End Select
+                        SetMaximumStressChecks(smi)
+                        ClearXMLresults(Results.RES(smi))
+                    End If
+                Next
+            Else
+                q2 = RunWaleIndexes.Count - 1
+                For smi = 0 To IsActive.GetUpperBound(0)
+                    Dim q As Integer = Math.Min(q2, smi)
+                    If IsActive(smi) And RunWaleIndexes(q) Then
+                        Select Case WalerSectionType
+                            Case ag.CONCRETESECTION
+                                PerformCapacityHYDwaleChecks(waleind, GeneralInfo, Project.Connectors2(WL_Index), smi, Project, DoWaleDesign)
+                            Case ag.STEELSECTION
+                                If MainSection.Type = 0 Then
+                                    PerformCapacityChecks(waleind, GeneralInfo, MainSection, smi, Project, DoWaleDesign)
+                                Else
+                                    fs = GetFS_Structural(smi, GeneralInfo)
+                                    PerformCapacityCheckConcrete(smi, MainSection, Project.Concrete, Project.RebarSteel, GeneralInfo, SlabDesign.MaterialCodes(GeneralInfo.ConcCodeIndex), fs)
+                                End If
+                            Case ag.TIMBERSECTION
+                                PerformCapacityChecksTimber(waleind, GeneralInfo, Project.Bearings(WL_Index), smi, Project, DoWaleDesign)
+                        End Select
+                        SetMaximumStressChecks(smi)
+                        ClearXMLresults(Results.RES(smi))
+                    End If
+                Next
+            End If
+
+        End Sub
+
+
+        Public Overloads Sub PerformCapacityChecks(ByRef waleind As Integer, ByRef GeneralInfo As SummaryTableBuilder.DesignSection, ByRef msec As WaleSectionModule.WaleSection, ByRef MywalerIndex As Integer, ByRef Project As CountryLookup.ProjectModel, ByVal FullBeamView As Boolean)
+
+            Dim MYBMC As New SteelDesignChecks.BeamChecker 'Section function object for steel beam functions
+            Dim UnbracedIndex As Integer = -1
+
+            Dim LB() As Double
+            Dim Lb2() As Integer
+            Dim LbJ() As Integer
+            Dim LbNum() As Integer
+            Dim LbMin() As Integer
+
+            Dim UNBrace() As Double
+            Dim XBrace() As Double
+            Dim YBrace() As Double
+
+            Dim SLength() As Double
+
+            GenerateUnbracedLengthsAndIndexes(LB, Lb2, LbJ, LbNum, LbMin, UnbracedIndex, MywalerIndex, waleind, UNBrace, SLength, Project, FullBeamView, YBrace, XBrace)
+
+            Dim MCont As New SteelBeamXml.BeamCheckData
+
+            MCont.Kx = XZ
+            MCont.Ky = XZ
+            MCont.FlexuralCapacity = XZ
+            MCont.ShearCapacity = XZ
+            MCont.Eccentricity = XZ
+
+            Dim nB As Double = XZ
+            Dim nW As Double = XZ
+
+            If msec.UseMultipleBeams Then
+                nB = msec.nBeams
+                nW = XZ / msec.nBeams
+            End If
+            msec.BM.E = Project.Steel(msec.SteelMatIndex).E
+            msec.BM.Fy = Project.Steel(msec.SteelMatIndex).Ft(0)
+
+
+            MCont.PhiFactor = DoF - msec.Beta
+            MCont.IsSwayFrame = True 'So if it is not locally unbraced the allowable for compression will be reduced with length
+
+            Dim FS As Double = GetFS_Structural(MywalerIndex, GeneralInfo)
+            If SteelCodes.CodeRecords(GeneralInfo.MySteelCode).IsService Then FS = XZ
+
+            nW *= FS
+            Dim MYMCAP As Double
+            Dim MyV As Double
+            Dim LBC As Double
+            Dim ns As Integer = Results.CoordX.GetUpperBound(0)
+            For jtop = 0 To ns
+                MCont.Lb = UNBrace(jtop)
+                MCont.Lx = SLength(jtop)
+                MCont.Ly = YBrace(jtop)
+
+                Results.RES(MywalerIndex).Lux(jtop) = SLength(jtop)
+                Results.RES(MywalerIndex).Luy(jtop) = MCont.Ly
+                Results.RES(MywalerIndex).Lub(jtop) = MCont.Lb
+                Results.RES(MywalerIndex).FS(jtop) = FS
+
+                Results.RES(MywalerIndex).MyXML(jtop).Add_SimpleText("Waler: " & Name)
+
+                Results.RES(MywalerIndex).MyXML(jtop).Add_SimpleText("Waler Index: " & jtop & " Strut Index: " & MywalerIndex)
+                Results.RES(MywalerIndex).MyXML(jtop).Add_SimpleText("UnBraced Length (Strong Axis): " & Math.Round(Results.CoordX(jtop), 2) & Project.GeneralInfo.Panel)
+                Results.RES(MywalerIndex).MyXML(jtop).Add_SimpleText("UnBraced Length (Weak Axis): " & Math.Round(Results.CoordY(jtop), 2) & Project.GeneralInfo.Panel)
+                MyV = Math.Max(Math.Abs(Results.RES(MywalerIndex).VI(jtop)), Math.Abs(Results.RES(MywalerIndex).VJ(jtop)))
+                MyV = Math.Max(Math.Abs(Results.RES(MywalerIndex).a(jtop)), Math.Abs(Results.RES(MywalerIndex).VJ(jtop)))
+                MyMcap = MYBMC.Mall_SteelBeam(msec.BM, SteelCodes.CodeRecords(GeneralInfo.MySteelCode), MCont, nW * Results.RES(MywalerIndex).PJ(jtop), GeneralInfo.ProjectInfo.UnitSystem, nW * Results.RES(MywalerIndex).MI(jtop), XBrace(jtop), False, msec.SteelMatIndex, Results.RES(MywalerIndex).MyXML(jtop), MyV, GeneralInfo.ProjectInfo, LBC, Nothing)
+                MyMcap = MyMcap * nB 'Convert Stress to Moment
+                Results.RES(MywalerIndex).McapL(jtop) = MyMcap / FS
+                Results.RES(MywalerIndex).McapR(jtop) = MyMcap / FS
+                Results.RES(MywalerIndex).StressCheck(jtop) = MCont.StressCheck
+                Results.RES(MywalerIndex).StressCheckM(jtop) = MCont.StressCheck
+                Results.RES(MywalerIndex).VcapL(jtop) = MCont.Utilization * nB / FS
+                Results.RES(MywalerIndex).VcapR(jtop) = MCont.Utilization * nB / FS
+                If MCont.Utilization > XW Then
+                    MCont.StressCheckV = Math.Max(Math.Abs(Results.RES(MywalerIndex).VI(jtop)), Math.Abs(Results.RES(MywalerIndex).VJ(jtop))) / Results.RES(MywalerIndex).VcapL(jtop)
+                Else
+                    MCont.StressCheckV = XQ
+                End If
+
+
+                Results.RES(MywalerIndex).StressCheckV(jtop) = MCont.StressCheckV
+
+
+            Next
+
+
+        End Sub
+
+    End Class
+
+End Module

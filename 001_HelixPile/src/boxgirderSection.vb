@@ -1,0 +1,387 @@
+Partial Public Class boxgirderSection
+    Inherits DeckSection
+
+    Public TopWidth As Double
+    Public BottomWidth As Double
+    Public H As Double
+    Public tfu As Double
+    Public tfb As Double
+    Public tw As Double 'plate girder webs thickness
+    Public SlantWebWidth As Double
+    Public CellWebThickness As Double
+    Public cellsnum As Integer
+    Public BottomFlangeWidth As Double
+    Public tilt As Double 'the tilt of inclined web with respect to vertical axis
+    Private webOffset As Double
+    Public matType As Integer
+    Public matId As Integer
+
+    Public Sub New(name As Object, w1 As Object, wo As Object, H As Object,
+                   tfu As Object, tfb As Object, tw As Object,
+                   wb As Object, tilt As Object, cellsnum As Object,
+                   hiw As Object, matId As Object, mattype As Object) 'w1 is full width
+        Me.type = "Box Girder Section"
+
+        Me.name = CStr(name)
+        Me.matId = BinaryResources.GetInt(1)
+        Me.matType = BinaryResources.GetInt(1)
+        'dimensions Set
+        Me.TopWidth = CDbl(w1)
+        Me.BottomWidth = CDbl(wo)
+        Me.H = CDbl(H)
+        Me.tfu = CDbl(tfu)
+        Me.tfb = CDbl(tfb)
+        Me.tw = CDbl(tw)
+        Me.BottomFlangeWidth = CDbl(wb)
+        Me.tilt = CDbl(tilt)
+        Me.cellsnum = CInt(cellsnum)
+        CellWebThickness = CDbl(hiw)
+        Me.SlantWebWidth = tw * Math.Sqrt((w1 / BinaryResources.GetInt(3) - wb - wo / BinaryResources.GetInt(3)) ^ BinaryResources.GetInt(3) + (H - tfu - tfb) ^ BinaryResources.GetInt(3)) / (H - tfu - tfb)
+        webOffset = tfb * (w1 / BinaryResources.GetInt(3) - wb - wo / BinaryResources.GetInt(3)) / (H - tfu - tfb)
+        'materials Set 
+        Me.matId = matId
+        Me.matType = mattype
+        'this is a generic section as spine concept
+        genericSectionasSpine()
+    End Sub
+
+    Public Sub New()
+        Me.type = "Box Girder Section"
+    End Sub
+
+    Public Sub New(name As Object)
+        Me.type = "Box Girder Section"
+
+        Me.name = CStr(name)
+        Me.matId = BinaryResources.GetInt(1)
+        matType = BinaryResources.GetInt(1)
+        'default dimensions Set 
+        TopWidth = BinaryResources.GetDouble(92)
+        BottomWidth = BinaryResources.GetDouble(11)
+        H = BinaryResources.GetDouble(51)
+        tfu = BinaryResources.GetDouble(22)
+        tfb = BinaryResources.GetDouble(22)
+        tw = BinaryResources.GetDouble(22)
+        BottomFlangeWidth = BinaryResources.GetDouble(9)
+        tilt = BinaryResources.GetDouble(8)
+        cellsnum = BinaryResources.GetInt(3)
+        CellWebThickness = BinaryResources.GetDouble(16)
+        Me.SlantWebWidth = tw * Math.Sqrt((TopWidth / BinaryResources.GetDouble(11) - BottomFlangeWidth - BottomWidth / BinaryResources.GetDouble(11)) ^ BinaryResources.GetDouble(11) + (H - tfu - tfb) ^ BinaryResources.GetDouble(11)) / (H - tfu - tfb)
+        webOffset = tfb * (TopWidth / BinaryResources.GetDouble(11) - BottomFlangeWidth - BottomWidth / BinaryResources.GetDouble(11)) / (H - tfu - tfb)
+        'this is a generic section as spine concept
+        genericSectionasSpine()
+
+    End Sub
+
+    Public Overrides Function CopyMe()
+        Dim me2 As New boxgirderSection(name, TopWidth, BottomWidth, H, tfu, tfb, tw, BottomFlangeWidth, tilt, cellsnum, CellWebThickness, matId, matType)
+        Return me2
+    End Function
+
+    Public Overrides Sub reloadproperties()
+        SlantWebWidth = tw * Math.Sqrt((TopWidth / BinaryResources.GetDouble(11) - BottomFlangeWidth - BottomWidth / BinaryResources.GetDouble(11)) ^ BinaryResources.GetDouble(11) + (H - tfu - tfb) ^ BinaryResources.GetDouble(11)) / (H - tfu - tfb)
+        webOffset = tfb * (TopWidth / BinaryResources.GetDouble(11) - BottomFlangeWidth - BottomWidth / BinaryResources.GetDouble(11)) / (H - tfu - tfb)
+        'this is a generic section as spine concept
+        genericSectionasSpine()
+    End Sub
+
+
+    Public Sub genericSectionasSpine()
+        'poligons Set for polygonal section 1
+        clear()
+
+        'set up poligonal section 
+        Dim plgs As New deckGirder
+        plgs.polygonals.Add(New PolygonalSection)
+        'polygonals Set for polygonal section 1
+        If matType = 0 Then
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.E = ModelInfo.Concrete(matId).E * ModelInfo.GeneralInfo.s
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.rho = ModelInfo.Concrete(matId).g * ModelInfo.GeneralInfo.s
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.G = plgs.polygonals(BinaryResources.GetInt(1)).Material.E / BinaryResources.GetDouble(11) / (BinaryResources.GetDouble(9) + ModelInfo.Concrete(matId).v)
+        Else
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.E = ModelInfo.Steel(matId).E * ModelInfo.GeneralInfo.s
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.rho = ModelInfo.Steel(matId).g * ModelInfo.GeneralInfo.s
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.G = plgs.polygonals(BinaryResources.GetInt(1)).Material.E / BinaryResources.GetDouble(11) / (BinaryResources.GetDouble(9) + ModelInfo.Steel(matId).v)
+        End If
+        'input poligon for polygonal section(i) and girder j
+        Dim plg1 As New polygon(BinaryResources.GetInt(0))
+        plg1.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11), BinaryResources.GetInt(1)))
+        plg1.addPoint(New point2d(TopWidth / BinaryResources.GetDouble(11), BinaryResources.GetInt(1)))
+        plg1.addPoint(New point2d(TopWidth / BinaryResources.GetDouble(11), -tfu))
+        plg1.addPoint(New point2d(TopWidth / BinaryResources.GetDouble(11) - BottomFlangeWidth, -tfu))
+        plg1.addPoint(New point2d(BottomWidth / BinaryResources.GetDouble(11), -H))
+        plg1.addPoint(New point2d(-BottomWidth / BinaryResources.GetDouble(11), -H))
+        plg1.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth, -tfu))
+        plg1.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11), -tfu))
+        plg1.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11), BinaryResources.GetInt(1)))
+        plgs.polygonals(BinaryResources.GetInt(1)).addPolygon(plg1)
+
+        'set polygonal designating voids for polygonal Section (i) and Girder(j)
+        If cellsnum = BinaryResources.GetInt(0) Then
+            Dim plgv As New polygon(-1)
+            plgv.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth + SlantWebWidth, -tfu))
+            plgv.addPoint(New point2d(TopWidth / BinaryResources.GetDouble(11) - BottomFlangeWidth - SlantWebWidth, -tfu))
+            plgv.addPoint(New point2d(BottomWidth / BinaryResources.GetDouble(11) - SlantWebWidth + webOffset, -H + tfb))
+            plgv.addPoint(New point2d(-BottomWidth / BinaryResources.GetDouble(11) + SlantWebWidth - webOffset, -H + tfb))
+            plgv.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth + SlantWebWidth, -tfu))
+            plgs.polygonals(BinaryResources.GetInt(1)).addPolygon(plgv)
+        ElseIf cellsnum >= BinaryResources.GetInt(3) Then 'multi-cell
+            Dim hole As Double = (TopWidth - BottomFlangeWidth * BinaryResources.GetDouble(11) - BinaryResources.GetDouble(11) * SlantWebWidth - (cellsnum - BinaryResources.GetInt(0)) * CellWebThickness) / (cellsnum)
+            'set up first cell
+            Dim plgv As New polygon(-1)
+            plgv.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth + SlantWebWidth, -tfu))
+            plgv.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth + SlantWebWidth + hole, -tfu))
+            plgv.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth + SlantWebWidth + hole, -H + tfb))
+            plgv.addPoint(New point2d(-BottomWidth / BinaryResources.GetDouble(11) + SlantWebWidth - webOffset, -H + tfb))
+            plgv.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth + SlantWebWidth, -tfu))
+            plgs.polygonals(BinaryResources.GetInt(1)).addPolygon(plgv)
+            'set up central cells
+            For i = BinaryResources.GetInt(0) To cellsnum - BinaryResources.GetInt(3) Step BinaryResources.GetInt(0)
+                plgv = New polygon(-1)
+                plgv.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth + SlantWebWidth + i * (CellWebThickness + hole), -tfu))
+                plgv.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth + SlantWebWidth + i * (CellWebThickness + hole) + hole, -tfu))
+                plgv.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth + SlantWebWidth + i * (CellWebThickness + hole) + hole, -H + tfb))
+                plgv.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth + SlantWebWidth + i * (CellWebThickness + hole), -H + tfb))
+                plgv.addPoint(New point2d(-TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth + SlantWebWidth + i * (CellWebThickness + hole), -tfu))
+                plgs.polygonals(BinaryResources.GetInt(1)).addPolygon(plgv)
+            Next
+            'set up last cell
+            plgv = New polygon(-1)
+            plgv.addPoint(New point2d(TopWidth / BinaryResources.GetDouble(11) - BottomFlangeWidth - SlantWebWidth - hole, -tfu))
+            plgv.addPoint(New point2d(TopWidth / BinaryResources.GetDouble(11) - BottomFlangeWidth - SlantWebWidth, -tfu))
+            plgv.addPoint(New point2d(BottomWidth / BinaryResources.GetDouble(11) - SlantWebWidth + webOffset, -H + tfb))
+            plgv.addPoint(New point2d(TopWidth / BinaryResources.GetDouble(11) - BottomFlangeWidth - SlantWebWidth - hole, -H + tfb))
+            plgv.addPoint(New point2d(TopWidth / BinaryResources.GetDouble(11) - BottomFlangeWidth - SlantWebWidth - hole, -tfu))
+            plgs.polygonals(BinaryResources.GetInt(1)).addPolygon(plgv)
+        End If
+        girders.Add(plgs)
+
+        'Section Vertices Set 
+        SectionVertices()
+        'Section Indices Set 
+        SectionIndices()
+        SectionColors()
+        'Section SideIndices Set 
+        SideIndices()
+        'Wire Indices Set 
+        WireIndices()
+        WireColors()
+        'Wire SideIndices Set 
+        WireSideIndices()
+        'calculate number of triangles and vertices for 3d section for every girder
+        girders(BinaryResources.GetInt(1)).calculateNums3Dgraphics()
+    End Sub
+
+    Public Overrides Sub WriteToXML(ByRef x As Xml.XmlWriter, ByVal id As Integer)
+        'geometry 
+        x.WriteStartElement("Section")
+        x.WriteAttributeString("id", id)
+        x.WriteElementString("Name", name)
+        x.WriteElementString("Type", Me.type)
+
+        x.WriteElementString("w1", TopWidth)
+        x.WriteElementString("wo", BottomWidth)
+        x.WriteElementString("H", H)
+        x.WriteElementString("tfu", tfu)
+        x.WriteElementString("tfb", tfb)
+        x.WriteElementString("tw", tw)
+        x.WriteElementString("tiw", CellWebThickness)
+        x.WriteElementString("cellsnum", cellsnum)
+        x.WriteElementString("tilt", tilt)
+        x.WriteElementString("matType", matType)
+        x.WriteElementString("matId", matId)
+        x.WriteEndElement()
+
+    End Sub
+
+    Public Overrides Sub ReadFromXML(ByRef xl As Xml.XmlNode)
+
+        For Each xi As Xml.XmlNode In xl.ChildNodes
+            Select Case xi.LocalName
+                Case "Name"
+                    name = xi.InnerText
+                Case "Type"
+                    Me.type = xi.InnerText
+                Case "w1"
+                    TopWidth = CDbl(xi.InnerText)
+                Case "wo"
+                    BottomWidth = CDbl(xi.InnerText)
+                Case "H"
+                    H = CDbl(xi.InnerText)
+                Case "tfu"
+                    tfu = CDbl(xi.InnerText)
+                Case "tfb"
+                    tfb = CDbl(xi.InnerText)
+                Case "tw"
+                    tw = CDbl(xi.InnerText)
+                Case "tiw"
+                    CellWebThickness = CDbl(xi.InnerText)
+                Case "cellsnum"
+                    cellsnum = CInt(xi.InnerText)
+                Case "tilt"
+                    tilt = CDbl(xi.InnerText)
+                Case "matType"
+                    matType = CInt(xi.InnerText)
+                Case "matId"
+                    matId = CInt(xi.InnerText)
+            End Select
+        Next
+    End Sub
+
+    Public Overrides Function getScale(ByRef illustrationobject As PictureBox)
+        Return CSng(BinaryResources.GetDouble(247) * Math.Min(illustrationobject.Width / TopWidth, illustrationobject.Height / H))
+    End Function
+
+    Public Overrides Sub PlotDimensions(ByRef illustration As System.Windows.Forms.PictureBox, scale As Double)
+        Dim dim1 As Double
+        dim1 = BinaryResources.GetDouble(97) / scale
+        sectionGraphics.drawVertDim(-TopWidth / BinaryResources.GetDouble(11), -H / BinaryResources.GetDouble(11), -TopWidth / BinaryResources.GetDouble(11), H / BinaryResources.GetDouble(11), "H=" & H & ModelInfo.GeneralInfo.pan, -dim1, scale)
+        ''determine dimension positions
+        sectionGraphics.drawHorDim(-TopWidth / BinaryResources.GetDouble(11), H / BinaryResources.GetDouble(11), TopWidth / BinaryResources.GetDouble(11), H / BinaryResources.GetDouble(11), "w1=" & TopWidth & ModelInfo.GeneralInfo.pan, dim1, scale)
+        ''determine dimension positions
+        sectionGraphics.drawHorDim(-BottomWidth / BinaryResources.GetDouble(11), -H / BinaryResources.GetDouble(11), BottomWidth / BinaryResources.GetDouble(11), -H / BinaryResources.GetDouble(11), "w0=" & BottomWidth & ModelInfo.GeneralInfo.pan, -dim1, scale)
+    End Sub
+
+    Public Overrides Function getH()
+        Return H
+    End Function
+    Public Sub SectionVertices()
+        Dim plgs = girders(BinaryResources.GetInt(1))
+        'Section Vertices Set 
+        Dim vert(BinaryResources.GetInt(81) - 1) As Single
+        'most external points 
+        vert(BinaryResources.GetInt(0)) = -TopWidth / BinaryResources.GetDouble(11)
+        vert(BinaryResources.GetInt(15)) = TopWidth / BinaryResources.GetDouble(11)
+        vert(BinaryResources.GetInt(18)) = TopWidth / BinaryResources.GetDouble(11) : vert(BinaryResources.GetInt(19)) = -tfu
+        vert(BinaryResources.GetInt(21)) = TopWidth / BinaryResources.GetDouble(11) - BottomFlangeWidth : vert(BinaryResources.GetInt(22)) = -tfu
+        vert(BinaryResources.GetInt(24)) = BottomWidth / BinaryResources.GetDouble(11) : vert(BinaryResources.GetInt(25)) = -H
+        vert(BinaryResources.GetInt(27)) = -BottomWidth / BinaryResources.GetDouble(11) : vert(BinaryResources.GetInt(28)) = -H
+        'rest of the section 
+        vert(BinaryResources.GetInt(66)) = -TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth : vert(BinaryResources.GetInt(42)) = -tfu
+        vert(BinaryResources.GetInt(68)) = -TopWidth / BinaryResources.GetDouble(11) : vert(BinaryResources.GetInt(69)) = -tfu
+        vert(BinaryResources.GetInt(71)) = -TopWidth / BinaryResources.GetDouble(11) + BottomFlangeWidth + SlantWebWidth : vert(BinaryResources.GetInt(72)) = -tfu
+        vert(BinaryResources.GetInt(74)) = TopWidth / BinaryResources.GetDouble(11) - BottomFlangeWidth - SlantWebWidth : vert(BinaryResources.GetInt(75)) = -tfu
+        vert(BinaryResources.GetInt(43)) = BottomWidth / BinaryResources.GetDouble(11) - SlantWebWidth + webOffset : vert(BinaryResources.GetInt(77)) = -H + tfb
+        vert(BinaryResources.GetInt(79)) = -BottomWidth / BinaryResources.GetDouble(11) + SlantWebWidth - webOffset : vert(BinaryResources.GetInt(80)) = -H + tfb
+        plgs.verticesBasic = vert
+    End Sub
+
+    Public Sub SectionColors()
+        girders(BinaryResources.GetInt(1)).colors = New Single(BinaryResources.GetInt(81) - 1) {}
+        For i = BinaryResources.GetInt(0) To BinaryResources.GetInt(23) Step BinaryResources.GetInt(0)
+            girders(BinaryResources.GetInt(1)).colors(BinaryResources.GetInt(2) * i - BinaryResources.GetInt(2)) = BinaryResources.GetDouble(247) - i / BinaryResources.GetDouble(95) * BinaryResources.GetDouble(111)
+            girders(BinaryResources.GetInt(1)).colors(BinaryResources.GetInt(2) * i - BinaryResources.GetInt(3)) = BinaryResources.GetDouble(247) - i / BinaryResources.GetDouble(95) * BinaryResources.GetDouble(111)
+            girders(BinaryResources.GetInt(1)).colors(BinaryResources.GetInt(2) * i - BinaryResources.GetInt(0)) = BinaryResources.GetDouble(247) - i / BinaryResources.GetDouble(95) * BinaryResources.GetDouble(111)
+        Next
+    End Sub
+
+    Public Sub SideIndices()
+        Dim no As Integer = BinaryResources.GetInt(1), no1 As Integer = BinaryResources.GetInt(23)
+        Dim plgs = girders(BinaryResources.GetInt(1))
+
+        Dim sindex(BinaryResources.GetInt(174) - 1) As Integer
+        sindex(BinaryResources.GetInt(1)) = no : sindex(BinaryResources.GetInt(0)) = no + BinaryResources.GetInt(0) : sindex(BinaryResources.GetInt(3)) = no + BinaryResources.GetInt(0) - no1 : sindex(BinaryResources.GetInt(2)) = no - no1
+        sindex(BinaryResources.GetInt(15)) = no + BinaryResources.GetInt(0) : sindex(BinaryResources.GetInt(16)) = no + BinaryResources.GetInt(3) : sindex(BinaryResources.GetInt(17)) = no + BinaryResources.GetInt(3) - no1 : sindex(BinaryResources.GetInt(18)) = no + BinaryResources.GetInt(0) - no1
+        sindex(BinaryResources.GetInt(19)) = no + BinaryResources.GetInt(3) : sindex(BinaryResources.GetInt(20)) = no + BinaryResources.GetInt(2) : sindex(BinaryResources.GetInt(21)) = no + BinaryResources.GetInt(2) - no1 : sindex(BinaryResources.GetInt(22)) = no + BinaryResources.GetInt(3) - no1 : sindex(BinaryResources.GetInt(23)) = no + BinaryResources.GetInt(2)
+        sindex(BinaryResources.GetInt(24)) = no + BinaryResources.GetInt(15) : sindex(BinaryResources.GetInt(25)) = no + BinaryResources.GetInt(15) - no1 : sindex(BinaryResources.GetInt(26)) = no + BinaryResources.GetInt(2) - no1 : sindex(BinaryResources.GetInt(27)) = no + BinaryResources.GetInt(15)
+        sindex(BinaryResources.GetInt(28)) = no + BinaryResources.GetInt(16) : sindex(BinaryResources.GetInt(14)) = no + BinaryResources.GetInt(16) - no1 : sindex(BinaryResources.GetInt(66)) = no + BinaryResources.GetInt(15) - no1 : sindex(BinaryResources.GetInt(42)) = no + BinaryResources.GetInt(16)
+        sindex(BinaryResources.GetInt(67)) = no + BinaryResources.GetInt(17) : sindex(BinaryResources.GetInt(68)) = no + BinaryResources.GetInt(17) - no1 : sindex(BinaryResources.GetInt(69)) = no + BinaryResources.GetInt(16) - no1 : sindex(BinaryResources.GetInt(70)) = no + BinaryResources.GetInt(17)
+        sindex(BinaryResources.GetInt(71)) = no + BinaryResources.GetInt(18) : sindex(BinaryResources.GetInt(72)) = no + BinaryResources.GetInt(18) - no1 : sindex(BinaryResources.GetInt(73)) = no + BinaryResources.GetInt(17) - no1 : sindex(BinaryResources.GetInt(74)) = no + BinaryResources.GetInt(18)
+        sindex(BinaryResources.GetInt(75)) = no + BinaryResources.GetInt(1) : sindex(BinaryResources.GetInt(76)) = no + BinaryResources.GetInt(1) - no1 : sindex(BinaryResources.GetInt(43)) = no + BinaryResources.GetInt(18) - no1
+        sindex(BinaryResources.GetInt(77)) = no + BinaryResources.GetInt(19) : sindex(BinaryResources.GetInt(78)) = no + BinaryResources.GetInt(20) : sindex(BinaryResources.GetInt(79)) = no + BinaryResources.GetInt(20) - no1 : sindex(BinaryResources.GetInt(80)) = no + BinaryResources.GetInt(19) - no1
+        sindex(BinaryResources.GetInt(81)) = no + BinaryResources.GetInt(20) : sindex(BinaryResources.GetInt(82)) = no + BinaryResources.GetInt(21) : sindex(BinaryResources.GetInt(256)) = no + BinaryResources.GetInt(21) - no1 : sindex(BinaryResources.GetInt(257)) = no + BinaryResources.GetInt(20) - no1
+        sindex(BinaryResources.GetInt(37)) = no + BinaryResources.GetInt(21) : sindex(BinaryResources.GetInt(39)) = no + BinaryResources.GetInt(22) : sindex(BinaryResources.GetInt(172)) = no + BinaryResources.GetInt(22) - no1 : sindex(BinaryResources.GetInt(258)) = no + BinaryResources.GetInt(21) - no1
+        sindex(BinaryResources.GetInt(259)) = no + BinaryResources.GetInt(22) : sindex(BinaryResources.GetInt(260)) = no + BinaryResources.GetInt(19) : sindex(BinaryResources.GetInt(173)) = no + BinaryResources.GetInt(19) - no1 : sindex(BinaryResources.GetInt(261)) = no + BinaryResources.GetInt(22) - no1
+        plgs.sideindices = sindex
+    End Sub
+
+    Public Sub WireIndices()
+        Dim no As Integer = BinaryResources.GetInt(1)
+        Dim plgs = girders(BinaryResources.GetInt(1))
+        Dim sindex(BinaryResources.GetInt(70) - 1) As Integer
+        sindex(BinaryResources.GetInt(1)) = no + BinaryResources.GetInt(1) : sindex(BinaryResources.GetInt(0)) = no + BinaryResources.GetInt(0) : sindex(BinaryResources.GetInt(3)) = no + BinaryResources.GetInt(0)
+        sindex(BinaryResources.GetInt(2)) = no + BinaryResources.GetInt(3) : sindex(BinaryResources.GetInt(15)) = no + BinaryResources.GetInt(3) : sindex(BinaryResources.GetInt(16)) = no + BinaryResources.GetInt(2) : sindex(BinaryResources.GetInt(17)) = no + BinaryResources.GetInt(2)
+        sindex(BinaryResources.GetInt(18)) = no + BinaryResources.GetInt(15) : sindex(BinaryResources.GetInt(19)) = no + BinaryResources.GetInt(15) : sindex(BinaryResources.GetInt(20)) = no + BinaryResources.GetInt(16) : sindex(BinaryResources.GetInt(21)) = no + BinaryResources.GetInt(16)
+        sindex(BinaryResources.GetInt(22)) = no + BinaryResources.GetInt(17) : sindex(BinaryResources.GetInt(23)) = no + BinaryResources.GetInt(17) : sindex(BinaryResources.GetInt(24)) = no + BinaryResources.GetInt(18) : sindex(BinaryResources.GetInt(25)) = no + BinaryResources.GetInt(18)
+        sindex(BinaryResources.GetInt(26)) = no + BinaryResources.GetInt(1) : sindex(BinaryResources.GetInt(27)) = no + BinaryResources.GetInt(19) : sindex(BinaryResources.GetInt(28)) = no + BinaryResources.GetInt(20) : sindex(BinaryResources.GetInt(14)) = no + BinaryResources.GetInt(20)
+        sindex(BinaryResources.GetInt(66)) = no + BinaryResources.GetInt(21) : sindex(BinaryResources.GetInt(42)) = no + BinaryResources.GetInt(21) : sindex(BinaryResources.GetInt(67)) = no + BinaryResources.GetInt(22) : sindex(BinaryResources.GetInt(68)) = no + BinaryResources.GetInt(22)
+        sindex(BinaryResources.GetInt(69)) = no + BinaryResources.GetInt(19)
+
+        plgs.Wireindices = sindex
+    End Sub
+
+    Public Sub WireColors()
+        girders(BinaryResources.GetInt(1)).wirecolors = New Single(BinaryResources.GetInt(81) - 1) {}
+    End Sub
+
+    Public Sub WireSideIndices()
+        Dim no As Integer = BinaryResources.GetInt(1), no1 As Integer = BinaryResources.GetInt(23)
+        Dim plgs = girders(BinaryResources.GetInt(1))
+        Dim sindex(BinaryResources.GetInt(70) - 1) As Integer
+        sindex(BinaryResources.GetInt(1)) = no : sindex(BinaryResources.GetInt(0)) = no - no1 : sindex(BinaryResources.GetInt(3)) = no + BinaryResources.GetInt(0) : sindex(BinaryResources.GetInt(2)) = no + BinaryResources.GetInt(0) - no1
+        sindex(BinaryResources.GetInt(15)) = no + BinaryResources.GetInt(3) : sindex(BinaryResources.GetInt(16)) = no + BinaryResources.GetInt(3) - no1 : sindex(BinaryResources.GetInt(17)) = no + BinaryResources.GetInt(2) : sindex(BinaryResources.GetInt(18)) = no + BinaryResources.GetInt(2) - no1
+        sindex(BinaryResources.GetInt(19)) = no + BinaryResources.GetInt(15) : sindex(BinaryResources.GetInt(20)) = no + BinaryResources.GetInt(15) - no1 : sindex(BinaryResources.GetInt(21)) = no + BinaryResources.GetInt(16) : sindex(BinaryResources.GetInt(22)) = no + BinaryResources.GetInt(16) - no1
+        sindex(BinaryResources.GetInt(23)) = no + BinaryResources.GetInt(17) : sindex(BinaryResources.GetInt(24)) = no + BinaryResources.GetInt(17) - no1 : sindex(BinaryResources.GetInt(25)) = no + BinaryResources.GetInt(18) : sindex(BinaryResources.GetInt(26)) = no + BinaryResources.GetInt(18) - no1
+        sindex(BinaryResources.GetInt(27)) = no + BinaryResources.GetInt(19) : sindex(BinaryResources.GetInt(28)) = no + BinaryResources.GetInt(19) - no1 : sindex(BinaryResources.GetInt(14)) = no + BinaryResources.GetInt(20) : sindex(BinaryResources.GetInt(66)) = no + BinaryResources.GetInt(20) - no1
+        sindex(BinaryResources.GetInt(42)) = no + BinaryResources.GetInt(21) : sindex(BinaryResources.GetInt(67)) = no + BinaryResources.GetInt(21) - no1 : sindex(BinaryResources.GetInt(68)) = no + BinaryResources.GetInt(22) : sindex(BinaryResources.GetInt(69)) = no + BinaryResources.GetInt(22) - no1
+        plgs.wireSideIndices = sindex
+    End Sub
+
+    Public Overrides Function getIntermediateSectionLinear(sec2 As Object, per As Double)
+        Dim boxsection As New boxgirderSection
+        boxsection.name = "special"
+        boxsection.TopWidth = TopWidth + (sec2.TopWidth - TopWidth) * per
+        boxsection.BottomWidth = BottomWidth + (sec2.BottomWidth - BottomWidth) * per
+        boxsection.H = H + (sec2.H - H) * per
+        boxsection.tfu = tfu + (sec2.tfu - tfu) * per
+        boxsection.tfb = tfb + (sec2.tfb - tfb) * per
+        boxsection.tw = tw + (sec2.tw - tw) * per
+        boxsection.BottomFlangeWidth = BottomFlangeWidth + (sec2.BottomFlangeWidth - BottomFlangeWidth) * per
+        boxsection.CellWebThickness = CellWebThickness + (sec2.CellWebThickness - CellWebThickness) * per
+        boxsection.matId = matId
+        boxsection.matType = matType
+        boxsection.tilt = tilt
+        boxsection.cellsnum = cellsnum
+        boxsection.SlantWebWidth = boxsection.tw * Math.Sqrt((boxsection.TopWidth / BinaryResources.GetDouble(11) - boxsection.BottomFlangeWidth - boxsection.BottomWidth / BinaryResources.GetDouble(11)) ^ BinaryResources.GetDouble(11) + (boxsection.H - boxsection.tfu - boxsection.tfb) ^ BinaryResources.GetDouble(11)) / (boxsection.H - boxsection.tfu - boxsection.tfb)
+        boxsection.webOffset = boxsection.tfb * (boxsection.TopWidth / BinaryResources.GetDouble(11) - boxsection.BottomFlangeWidth - boxsection.BottomWidth / BinaryResources.GetDouble(11)) / (boxsection.H - boxsection.tfu - boxsection.tfb)
+        boxsection.genericSectionasSpine()
+        Return boxsection
+    End Function
+
+    Public Overrides Function getIntermediateSection(ByRef Li As Double, ByRef splineList As ParabolaSectionData)
+
+        Dim boxsection As New boxgirderSection
+        boxsection.name = "special"
+        boxsection.TopWidth = splineList.splines(BinaryResources.GetInt(1)).SplineValue(Li)
+        boxsection.BottomWidth = splineList.splines(BinaryResources.GetInt(0)).SplineValue(Li)
+        boxsection.H = splineList.splines(BinaryResources.GetInt(3)).SplineValue(Li)
+        boxsection.tfu = splineList.splines(BinaryResources.GetInt(2)).SplineValue(Li)
+        boxsection.tfb = splineList.splines(BinaryResources.GetInt(15)).SplineValue(Li)
+        boxsection.tw = splineList.splines(BinaryResources.GetInt(16)).SplineValue(Li)
+        boxsection.BottomFlangeWidth = splineList.splines(BinaryResources.GetInt(17)).SplineValue(Li)
+        boxsection.CellWebThickness = splineList.splines(BinaryResources.GetInt(18)).SplineValue(Li)
+        boxsection.matId = matId
+        boxsection.matType = matType
+        boxsection.tilt = tilt
+        boxsection.cellsnum = cellsnum
+        boxsection.SlantWebWidth = boxsection.tw * Math.Sqrt((boxsection.TopWidth / BinaryResources.GetDouble(11) - boxsection.BottomFlangeWidth - boxsection.BottomWidth / BinaryResources.GetDouble(11)) ^ BinaryResources.GetDouble(11) + (boxsection.H - boxsection.tfu - boxsection.tfb) ^ BinaryResources.GetDouble(11)) / (boxsection.H - boxsection.tfu - boxsection.tfb)
+        boxsection.webOffset = boxsection.tfb * (boxsection.TopWidth / BinaryResources.GetDouble(11) - boxsection.BottomFlangeWidth - boxsection.BottomWidth / BinaryResources.GetDouble(11)) / (boxsection.H - boxsection.tfu - boxsection.tfb)
+        boxsection.genericSectionasSpine()
+        Return boxsection
+    End Function
+    Public Overrides Function GetSplineValue(i As Object)
+        If i = BinaryResources.GetInt(1) Then Return TopWidth
+        If i = BinaryResources.GetInt(0) Then Return BottomWidth
+        If i = BinaryResources.GetInt(3) Then Return H
+        If i = BinaryResources.GetInt(2) Then Return tfu
+        If i = BinaryResources.GetInt(15) Then Return tfb
+        If i = BinaryResources.GetInt(16) Then Return tw
+        If i = BinaryResources.GetInt(17) Then Return BottomFlangeWidth
+        If i = BinaryResources.GetInt(18) Then Return CellWebThickness
+    End Function
+
+
+    Public Overrides Function SplineParNum()
+        Return BinaryResources.GetInt(19)
+    End Function
+End Class
