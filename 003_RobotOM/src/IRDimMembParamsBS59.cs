@@ -17,10 +17,10 @@ namespace RobotOM
         /// takes the next even number, so reordering or inserting members shifts every later id.
         /// </summary>
         [DispId(0x60020000)]
-        IRDimBuckDiagramBS59 BucklingDiagramY { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020000)] get; [param: In, MarshalAs(UnmanagedType.Interface), DispId(0x60020000)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        IRDimBuckDiagramBS59 BucklingDiagramY { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020000)] get; [param: In, MarshalAs(UnmanagedType.Interface)] [DispId(0x60020000)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         [DispId(0x60020002)]
-        IRDimBuckDiagramBS59 BucklingDiagramZ { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020002)] get; [param: In, MarshalAs(UnmanagedType.Interface), DispId(0x60020002)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        IRDimBuckDiagramBS59 BucklingDiagramZ { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020002)] get; [param: In, MarshalAs(UnmanagedType.Interface)] [DispId(0x60020002)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         /// <summary>
         /// Plain buckling length coefficient about Y. It sits beside the diagram property, and the
@@ -37,14 +37,14 @@ namespace RobotOM
         /// other diagram-typed properties.
         /// </summary>
         [DispId(0x60020008)]
-        IRDimLaterBuckTypeBS59 LatBuckType { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020008)] get; [param: In, MarshalAs(UnmanagedType.Interface), DispId(0x60020008)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        IRDimLaterBuckTypeBS59 LatBuckType { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020008)] get; [param: In, MarshalAs(UnmanagedType.Interface)] [DispId(0x60020008)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         /// <summary>
         /// One lateral buckling length diagram is kept per flange, lower and upper, so the two can
         /// be set independently.
         /// </summary>
         [DispId(0x6002000a)]
-        IRDimLatBuckLengthCoefDiagramBS59 LatBuckLengthCoef_LowFlan { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002000a)] get; [param: In, MarshalAs(UnmanagedType.Interface), DispId(0x6002000a)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        IRDimLatBuckLengthCoefDiagramBS59 LatBuckLengthCoef_LowFlan { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002000a)] get; [param: In, MarshalAs(UnmanagedType.Interface)] [DispId(0x6002000a)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         [DispId(0x6002000c)]
         IRDimLatBuckLengthCoefDiagramBS59 LatBuckLengthCoef_UppFlan { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002000c)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002000c)] [param: In, MarshalAs(UnmanagedType.Interface)] set; }
@@ -70,16 +70,16 @@ namespace RobotOM
         /// moment-distribution type of the 2000 edition.
         /// </summary>
         [DispId(0x60020014)]
-        IRDimEqUniformMomentDiagramBS59 EqMomentFactor_my { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020014)] get; [param: In, MarshalAs(UnmanagedType.Interface), DispId(0x60020014)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        IRDimEqUniformMomentDiagramBS59 EqMomentFactor_my { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020014)] get; [param: In, MarshalAs(UnmanagedType.Interface)] [DispId(0x60020014)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         [DispId(0x60020016)]
-        IRDimEqUniformMomentDiagramBS59 EqMomentFactor_mz { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020016)] get; [param: In, MarshalAs(UnmanagedType.Interface), DispId(0x60020016)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        IRDimEqUniformMomentDiagramBS59 EqMomentFactor_mz { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020016)] get; [param: In, MarshalAs(UnmanagedType.Interface)] [DispId(0x60020016)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         [DispId(0x60020018)]
-        double UserDefSlendCorrectionFactor_n { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020018)] get; [param: In, DispId(0x60020018)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        double UserDefSlendCorrectionFactor_n { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020018)] get; [param: In] [DispId(0x60020018)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         [DispId(0x6002001a)]
-        double UserDefEqMomentFactor_my { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001a)] get; [param: In, DispId(0x6002001a)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        double UserDefEqMomentFactor_my { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001a)] get; [param: In] [DispId(0x6002001a)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         [DispId(0x6002001c)]
         double UserDefEqMomentFactor_mz { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001c)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001c)] [param: In] set; }

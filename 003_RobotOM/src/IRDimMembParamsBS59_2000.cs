@@ -12,10 +12,10 @@ namespace RobotOM
     public interface IRDimMembParamsBS59_2000
     {
         [DispId(0x60020000)]
-        IRDimBuckDiagramBS59_2000 BucklingDiagramY { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020000)] get; [param: In, MarshalAs(UnmanagedType.Interface), DispId(0x60020000)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        IRDimBuckDiagramBS59_2000 BucklingDiagramY { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020000)] get; [param: In, MarshalAs(UnmanagedType.Interface)] [DispId(0x60020000)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         [DispId(0x60020002)]
-        IRDimBuckDiagramBS59_2000 BucklingDiagramZ { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020002)] get; [param: In, MarshalAs(UnmanagedType.Interface), DispId(0x60020002)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        IRDimBuckDiagramBS59_2000 BucklingDiagramZ { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020002)] get; [param: In, MarshalAs(UnmanagedType.Interface)] [DispId(0x60020002)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         [DispId(0x60020004)]
         double BuckLengthCoeffY { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020004)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020004)] [param: In] set; }
@@ -35,7 +35,7 @@ namespace RobotOM
         /// default marshalling for IRDimBuckCurveBS59_2000 applies.
         /// </summary>
         [DispId(0x6002000a)]
-        IRDimBuckCurveBS59_2000 BuckCurveZ { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002000a)] get; [param: In, DispId(0x6002000a)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        IRDimBuckCurveBS59_2000 BuckCurveZ { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002000a)] get; [param: In] [DispId(0x6002000a)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         /// <summary>
         /// Lateral buckling type uses the edition-specific _2000 interface, so an object from the
@@ -45,7 +45,7 @@ namespace RobotOM
         IRDimLaterBuckTypeBS59_2000 LatBuckType { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002000c)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002000c)] [param: In, MarshalAs(UnmanagedType.Interface)] set; }
 
         [DispId(0x6002000e)]
-        IRDimLatBuckLengthCoefDiagramBS59_2000 LatBuckLengthCoef_LowFlan { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002000e)] get; [param: In, MarshalAs(UnmanagedType.Interface), DispId(0x6002000e)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        IRDimLatBuckLengthCoefDiagramBS59_2000 LatBuckLengthCoef_LowFlan { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002000e)] get; [param: In, MarshalAs(UnmanagedType.Interface)] [DispId(0x6002000e)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         [DispId(0x60020010)]
         IRDimLatBuckLengthCoefDiagramBS59_2000 LatBuckLengthCoef_UppFlan { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020010)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020010)] [param: In, MarshalAs(UnmanagedType.Interface)] set; }
@@ -61,17 +61,17 @@ namespace RobotOM
         /// UserDefLatBuckMltCoef that follows.
         /// </summary>
         [DispId(0x60020016)]
-        IRDimCoefOfMomentDistrDiagramBS59_2000 LatBuckMltCoef { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020016)] get; [param: In, MarshalAs(UnmanagedType.Interface), DispId(0x60020016)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        IRDimCoefOfMomentDistrDiagramBS59_2000 LatBuckMltCoef { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020016)] get; [param: In, MarshalAs(UnmanagedType.Interface)] [DispId(0x60020016)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         [DispId(0x60020018)]
-        double UserDefLatBuckMltCoef { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020018)] get; [param: In, DispId(0x60020018)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        double UserDefLatBuckMltCoef { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020018)] get; [param: In] [DispId(0x60020018)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         /// <summary>
         /// The y and z equivalent moment factors share IRDimCoefOfMomentDistrDiagramBS59_2000 with
         /// LatBuckMltCoef, so one diagram object type serves all three.
         /// </summary>
         [DispId(0x6002001a)]
-        IRDimCoefOfMomentDistrDiagramBS59_2000 EqMomentFactor_my { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001a)] get; [param: In, MarshalAs(UnmanagedType.Interface), DispId(0x6002001a)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        IRDimCoefOfMomentDistrDiagramBS59_2000 EqMomentFactor_my { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001a)] get; [param: In, MarshalAs(UnmanagedType.Interface)] [DispId(0x6002001a)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         [DispId(0x6002001c)]
         IRDimCoefOfMomentDistrDiagramBS59_2000 EqMomentFactor_mz { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001c)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001c)] [param: In, MarshalAs(UnmanagedType.Interface)] set; }
@@ -80,7 +80,7 @@ namespace RobotOM
         /// Numeric moment factor about y, held separately from the diagram object of the same axis.
         /// </summary>
         [DispId(0x6002001e)]
-        double UserDefEqMomentFactor_my { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001e)] get; [param: In, DispId(0x6002001e)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
+        double UserDefEqMomentFactor_my { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001e)] get; [param: In] [DispId(0x6002001e)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] set; }
 
         [DispId(0x60020020)]
         double UserDefEqMomentFactor_mz { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020020)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020020)] [param: In] set; }
