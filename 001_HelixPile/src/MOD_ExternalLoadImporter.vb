@@ -1777,7 +1777,7 @@ Module MOD_ExternalLoadImporter
                     End If
                 Next
                 k = 0
-                For Each lcase In casenames
+                For Each lcase As String In casenames
                     k += 1
                     For Each JRvar In JRD
                         Try
