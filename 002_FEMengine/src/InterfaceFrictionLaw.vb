@@ -23,7 +23,7 @@ Public Class InterfaceFrictionLaw
     Public Function copyMe()
 
         ' Only parameters are passed, so the stress state is not copied.
-        Return New InterfaceFrictionLawOpt(phi, psi, Dt, Dn, IsElastic, False)
+        Return New InterfaceFrictionLaw(phi, psi, Dt, Dn, IsElastic)
     End Function
 
     Public Sub CalculationDepSnPlaneStrain(ByRef de As DenseMatrix, ByRef Dep As DenseMatrix, ByRef Sn As DenseMatrix)

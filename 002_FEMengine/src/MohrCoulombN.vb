@@ -761,8 +761,8 @@ Public Class MohrCoulombN
         ' The code takes eigenvalue 0 as s3 and eigenvalue 2 as s1, so it relies on ascending
         ' order from the symmetric solver. Dir1 is built from eigenvector column 0, so it is the
         ' projector that goes with s3, and Dir3 goes with s1.
-        Dim evd As LinearAlgebra.Factorization.Evd(Of Double) = A.Evd(Symmetricity.Symmetric)
-        Dim eigenvals As LinearAlgebra.Complex.Vector = evd.EigenValues
+        Dim evd As MathNet.Numerics.LinearAlgebra.Factorization.Evd(Of Double) = A.Evd(Symmetricity.Symmetric)
+        Dim eigenvals As MathNet.Numerics.LinearAlgebra.Complex.Vector = evd.EigenValues
         Dim eigenvecs As Matrix(Of Double) = evd.EigenVectors
         s3 = eigenvals.Real(0)
         s2 = eigenvals.Real(1)

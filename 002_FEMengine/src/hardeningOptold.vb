@@ -1436,10 +1436,10 @@ lblAlone:
         Return 2 * (-sigma1 * sinphi + co * cosphi) / (1 - sinphi) / Rf
     End Function
     ''' <summary>
-    ''' Builds a hardeningOpt from the material parameters only, with MATid 1.
+    ''' Builds a hardeningOptold from the material parameters only, with MATid 1.
     ''' </summary>
     Public Function CopyMat()
-        Return New hardeningOpt(1, E50ref, Eurref, m, sigmaref, v, co, phi, psi, Kw)
+        Return New hardeningOptold(1, E50ref, Eurref, m, sigmaref, v, co, phi, psi, Kw)
 
     End Function
 

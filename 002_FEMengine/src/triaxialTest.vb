@@ -30,19 +30,19 @@ Public Class triaxialTest
             If Not strArraySoil.GetUpperBound(0) = 0 Then
                 If strArraySoil(0) = "VonMisesOpt" Then
                     If strArraySoil(5) = "undrained" Then
-                        materialModel = New VonMisesOpt(strArraySoil(1), strArraySoil(2), strArraySoil(3), strArraySoil(4), strArraySoil(6))
+                        materialModel = New VonMises(strArraySoil(1), strArraySoil(2), strArraySoil(3), strArraySoil(4), strArraySoil(6))
                     Else
-                        materialModel = New VonMisesOpt(strArraySoil(1), strArraySoil(2), strArraySoil(3), strArraySoil(4), 0)
+                        materialModel = New VonMises(strArraySoil(1), strArraySoil(2), strArraySoil(3), strArraySoil(4), 0)
                     End If
                 ElseIf strArraySoil(0) = "DruckerPragerOpt" Then
                     If strArraySoil(7) = "undrained" Then
                         ' Angles are read in degrees and converted to radians, e.g. 30 gives
                         ' 2*PI*30/360 = 0.5236.
-                        materialModel = New DruckerPragerOpt(strArraySoil(1), strArraySoil(2), strArraySoil(3), strArraySoil(4), 2 * PI * CDbl(strArraySoil(5)) / 360.0, 2 * PI * CDbl(strArraySoil(6)) / 360.0, strArraySoil(8), strArraySoil(9), False)
+                        materialModel = New DruckerPragerOpt2(strArraySoil(1), strArraySoil(2), strArraySoil(3), strArraySoil(4), 2 * PI * CDbl(strArraySoil(5)) / 360.0, 2 * PI * CDbl(strArraySoil(6)) / 360.0, strArraySoil(8)) With {.Pt = strArraySoil(9), .TensionCUTOFF = False}
                     Else
                         ' On a drained line the undrained parameter is passed as 0, while token 9
                         ' is still always passed.
-                        materialModel = New DruckerPragerOpt(strArraySoil(1), strArraySoil(2), strArraySoil(3), strArraySoil(4), 2 * PI * CDbl(strArraySoil(5)) / 360.0, 2 * PI * CDbl(strArraySoil(6)) / 360.0, 0, strArraySoil(9), False)
+                        materialModel = New DruckerPragerOpt2(strArraySoil(1), strArraySoil(2), strArraySoil(3), strArraySoil(4), 2 * PI * CDbl(strArraySoil(5)) / 360.0, 2 * PI * CDbl(strArraySoil(6)) / 360.0, 0) With {.Pt = strArraySoil(9), .TensionCUTOFF = False}
                     End If
                 ElseIf strArraySoil(0) = "InitialStress" Then
 
