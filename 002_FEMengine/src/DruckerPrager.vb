@@ -83,7 +83,7 @@ Public Class DruckerPrager
 
         dg = (Math.Sqrt(J2s(strial)) + hta * Ptrial - ksi * YieldingStress(etotalplastic, co, Ho)) / (G + K * hta * htapaula + Ho * ksi ^ 2)         'for plastic polarization loading
 
-        If yieldingcriterion(sigtrialeffect, etotalplastic, hta) < 0.0 Then
+        If yieldingcriterion(sigtrialeffect, YieldingStress(etotalplastic, co, Ho), Ptrial) < 0.0 Then
             Sn(0, 0) = sigtrialeffect(0, 0)
             Sn(1, 0) = sigtrialeffect(1, 0)
             Sn(2, 0) = sigtrialeffect(5, 0)
@@ -104,6 +104,7 @@ Public Class DruckerPrager
                 Sn(0, 0) += snh
                 Sn(1, 0) += snh
                 Sn(2, 0) += snh
+                Sn = DenseMatrix.OfArray({{Sn(0, 0)}, {Sn(1, 0)}, {Sn(5, 0)}})
 
                 ' The elastic strain is rebuilt from the returned stress: deviator/(2G), plus
                 ' p/(3K) on each normal slot, so the volumetric sum is p/K.
@@ -141,7 +142,7 @@ Public Class DruckerPrager
 
         ' etotalplastic changes only in update(), so this check gives the same result as the
         ' stress check above.
-        If True = (yieldingcriterion(sigtrialeffect, etotalplastic, hta) < 0.0) Then
+        If True = (yieldingcriterion(sigtrialeffect, YieldingStress(etotalplastic, co, Ho), Ptrial) < 0.0) Then
             Dep(0, 0) = Cel(0, 0)
             Dep(0, 1) = Cel(0, 1)
             Dep(1, 0) = Cel(1, 0)

@@ -43,7 +43,7 @@ Public Class DruckerPragerOpt2
 
         ' The constructor always switches the cutoff on, overriding the field default.
         TensionCUTOFF = True     ' True:1 = cut off tension, False:0 = no cut off
-        Pt = -co ' tension
+        Pt = co ' tension
 
     End Sub
 

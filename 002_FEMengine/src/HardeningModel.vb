@@ -74,6 +74,7 @@ Partial Public Class HardeningModel
 
         Me.phi = phi
         Me.psi = psi
+        Me.c = c
     End Sub
 #End Region
 

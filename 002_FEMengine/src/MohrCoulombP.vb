@@ -127,6 +127,7 @@ Public Class MohrCoulombP
         b(4, 0) = dePS(4, 0) / 2
         b(5, 0) = dePS(5, 0) / 2
 
+        calcEGK(sno(0, 0) + sno(1, 0) + sno(2, 0))
         Dim Eaux As Double = E
 
         Dim G As Double = Eaux / 2 / (1 + v)
@@ -230,7 +231,7 @@ Public Class MohrCoulombP
             ''elastic step
             For i As Integer = 0 To 5
                 For j As Integer = 0 To 5
-                    Dep(i, j) = Cel(i, j)
+                    Dep(i, j) = factor * Cel(i, j)
                 Next
             Next
         Else

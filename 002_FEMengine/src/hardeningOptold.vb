@@ -1529,7 +1529,7 @@ lblAlone:
 
             ' E_k = (σ - σ_other·I)/(σ_k - σ_other), since dum2 = -σ_other; for sx = 3, sy = 1,
             ' sxy = 0, E_0 is (1, 0, 0).
-            For k = 0 To 1
+            For k As Integer = 0 To 1
 
                 dum2 = sp(k) - trace
                 N0 = 1 / (sp(k) + dum2)
@@ -1551,7 +1551,7 @@ lblAlone:
         Dim ATEMP(0 To N, 0 To N) As Double
         Dim C(0 To N) As Double
         Dim d(0 To N) As Double
-        Dim REMAIN, ELEMNT As Double
+        Dim REMAIN, ELEMNT, G As Double
         For i = 0 To N
             For j = 0 To N
                 ATEMP(i, j) = 0
