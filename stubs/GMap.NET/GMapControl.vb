@@ -101,9 +101,10 @@ Namespace GMap.NET.WindowsForms
 
         ''' <summary>The control pixel where a geographic position falls.</summary>
         Public Function FromLatLngToLocal(point As PointLatLng) As GPoint
-            Dim c = ToWorldPixel(_position)
-            Dim p = ToWorldPixel(point)
-            Return New GPoint(CLng(Math.Round(p.X - c.X + Width / 2.0)), CLng(Math.Round(p.Y - c.Y + Height / 2.0)))
+            Dim cx, cy, px, py As Double
+            ToWorldPixel(_position, cx, cy)
+            ToWorldPixel(point, px, py)
+            Return New GPoint(CLng(Math.Round(px - cx + Width / 2.0)), CLng(Math.Round(py - cy + Height / 2.0)))
         End Function
 
         ''' <summary>Centres the map on the place the provider's geocoder finds for the words.</summary>
@@ -125,21 +126,21 @@ Namespace GMap.NET.WindowsForms
         End Function
 
         ' Web-Mercator world pixel of a position at the current zoom.
-        Private Function ToWorldPixel(p As PointLatLng) As PointF
+        Private Sub ToWorldPixel(p As PointLatLng, ByRef x As Double, ByRef y As Double)
             Dim size = 256.0 * Math.Pow(2.0, _zoom)
             Dim lat = Math.Max(-85.05112878, Math.Min(85.05112878, p.Lat)) * Math.PI / 180.0
             Dim s = Math.Sin(lat)
-            Dim x = (p.Lng + 180.0) / 360.0 * size
-            Dim y = (0.5 - Math.Log((1.0 + s) / (1.0 - s)) / (4.0 * Math.PI)) * size
-            Return New PointF(CSng(x), CSng(y))
-        End Function
+            x = (p.Lng + 180.0) / 360.0 * size
+            y = (0.5 - Math.Log((1.0 + s) / (1.0 - s)) / (4.0 * Math.PI)) * size
+        End Sub
 
         ' Inverse of FromLatLngToLocal, for panning and zooming at the mouse.
         Private Function FromLocalToLatLng(x As Integer, y As Integer) As PointLatLng
             Dim size = 256.0 * Math.Pow(2.0, _zoom)
-            Dim c = ToWorldPixel(_position)
-            Dim wx = c.X + x - Width / 2.0
-            Dim wy = c.Y + y - Height / 2.0
+            Dim cx, cy As Double
+            ToWorldPixel(_position, cx, cy)
+            Dim wx = cx + x - Width / 2.0
+            Dim wy = cy + y - Height / 2.0
             Dim lng = wx / size * 360.0 - 180.0
             Dim lat = 90.0 - 360.0 * Math.Atan(Math.Exp((wy / size - 0.5) * 2.0 * Math.PI)) / Math.PI
             Return New PointLatLng(lat, lng)

@@ -1,12 +1,13 @@
 ' Stand-in for OpenTK's GLControl (the OpenTK.GLControl library), which no registry here
-' serves; OpenTK 2.0.0 itself is served and used. This is NOT the real control and no
-' renderer is rebuilt: it is a plain Windows Forms control with the members the 3D windows
-' call. It creates no OpenGL context: MakeCurrent and SwapBuffers do nothing, VSync is only
-' kept. Without a current context an OpenTK GL.* call jumps to an unloaded entry point and
-' the Mono runtime aborts the whole process (SIGSEGV, seen here); and
-' GraphicsContext.CurrentContext is Nothing. So that the windows can open and stay open, this
-' control raises no Paint event (the 3D windows draw only with GL in their Paint handlers):
-' it paints its background alone. GL calls the windows make elsewhere are not guarded.
+' serves; OpenTK 2.0.0 itself is served and used (GraphicsMode, GL). This is NOT the real
+' control and no renderer is rebuilt: it is a plain Windows Forms control with the members the
+' 3D windows call. It creates no OpenGL context: MakeCurrent and SwapBuffers do nothing and
+' VSync is only kept. Without a current context an OpenTK GL.* call jumps to an entry point
+' that was never loaded and the Mono runtime aborts the whole process (SIGSEGV, seen here),
+' and GraphicsContext.CurrentContext is Nothing. The 3D windows draw with GL in their Paint
+' handlers, so this control raises no Paint event: it paints its background only, and the
+' windows open and stay open with an empty view. GL calls a window makes outside Paint (such
+' as texture loading) are not guarded and would abort the process the same way.
 
 Namespace OpenTK
 
@@ -16,12 +17,10 @@ Namespace OpenTK
         Public Property VSync As Boolean
 
         Public Sub New()
-            Me.New(Nothing)
         End Sub
 
         ''' <summary>The pixel format is ignored: no context is made from it.</summary>
         Public Sub New(mode As Graphics.GraphicsMode)
-            DoubleBuffered = True
         End Sub
 
         ''' <summary>Would make this control's GL context current; there is none here.</summary>
