@@ -76,10 +76,6 @@ Namespace GMap.NET.MapProviders
             status = GeoCoderStatusCode.ServerUnreachable
             Return Nothing
         End Function
-
-        Public Overrides Function ToString() As String
-            Return Name
-        End Function
     End Class
 
     Public Class GMapProviders
