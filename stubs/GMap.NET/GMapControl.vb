@@ -5,7 +5,8 @@
 ' as a dot on its background, pans with the drag button and zooms with the mouse wheel, and
 ' raises the Control events (Paint, MouseMove) that the program's handlers use.
 ' FromLatLngToLocal is a real spherical Web-Mercator projection (256-pixel tiles at zoom 0),
-' centred on Position; Bearing is kept but does not rotate the projection.
+' centred on Position; Bearing is kept but does not rotate the projection. Zoom is held
+' between MinZoom and MaxZoom (0 and 24 unless the program sets them).
 
 Namespace GMap.NET.WindowsForms
 
