@@ -4,10 +4,10 @@
 ' controls (labels, tables with rows and cells, panels, pictures, page breaks, page numbers) and
 ' sub-reports - with every value the code sets on them.
 ' CreateDocument walks that tree into pages: bands in the order report header, group header, detail;
-' in each band the controls by Top; sub-reports and panels inline; a page break starts a new page
-' (not on a still empty page); labels and cells give text lines (a table row gives its cells joined
-' by " | "), a picture box gives its image; the page header's controls head every page, a page-info
-' control reading "n / total". Pages are not cut by height.
+' in each band the controls by Top; sub-reports and panels inline. A page break starts a new page
+' (not on a still empty one; a report with nothing to print has no pages). Labels and cells give
+' text lines, a table row its cells joined by " | ", a picture box its image. The page header's
+' controls head every page, a page-info control as "n / total". Pages are not cut by height.
 ' Exports: ExportToRtf writes a real, simple RTF file of those pages (text, PNG pictures, page breaks
 ' in page-by-page mode). ExportToPdf writes no PDF: it writes the pages as plain UTF-8 text to the
 ' file name given. ShowPreviewDialog opens the plain text window of XtraPrinting.vb.
@@ -155,7 +155,8 @@ Namespace DevExpress.XtraReports.UI
             Pages.Clear()
             Pages.Add(New DevExpress.XtraPrinting.Page)
             CollectBands(Me)
-            If Pages.Count > 1 AndAlso Pages(Pages.Count - 1).Items.Count = 0 Then Pages.RemoveAt(Pages.Count - 1)
+            ' A report with nothing printable has no pages.
+            If Pages(Pages.Count - 1).Items.Count = 0 Then Pages.RemoveAt(Pages.Count - 1)
             Dim header = Bands.OfType(Of PageHeaderBand)().FirstOrDefault()
             If header IsNot Nothing Then
                 For i = 0 To Pages.Count - 1
