@@ -1,0 +1,66 @@
+' Stand-in for the program's hidden numbers: BinaryResources.GetInt/GetInt2/GetLong/GetDouble/
+' GetDouble2/GetFloat/GetSingle(id), and the other names NumberConstants and
+' HelixPile.NumericConstants (whose phn, php and phq are the same reads), which reach this class.
+' The program reads its numbers by id from data that is not in this project. That data is absent
+' on purpose and is not recovered here: every read returns the same value whatever the id, so
+' none of the hidden data is carried.
+' Integer, Long and Double reads return 0.
+' Single reads (GetFloat, GetSingle, php) return 8, not 0: the start fails on 0, because the
+' module fields UnitConversions.ValueFont and MathReport.NormalFont are built as New Font(name,
+' GetFloat(n)), and a font of size 0 throws, so those modules cannot load. 8 is chosen over 1
+' because the same reads give the font sizes of text and the AutoScaleDimensions of forms that
+' scale by font: with 1, text is too small to read and such forms grow to 7 by 14 times their
+' size; with 8 both stay usable. Pens whose width is read here are drawn 8 wide.
+Public Class BinaryResources
+
+    Public Shared Function GetInt(id As Integer) As Integer
+        Return 0
+    End Function
+
+    Public Shared Function GetInt2(id As Integer) As Integer
+        Return 0
+    End Function
+
+    Public Shared Function GetLong(id As Integer) As Long
+        Return 0
+    End Function
+
+    Public Shared Function GetDouble(id As Integer) As Double
+        Return 0
+    End Function
+
+    Public Shared Function GetDouble2(id As Integer) As Double
+        Return 0
+    End Function
+
+    Public Shared Function GetFloat(id As Integer) As Single
+        Return 8
+    End Function
+
+    Public Shared Function GetSingle(id As Integer) As Single
+        Return 8
+    End Function
+
+    Public Shared Function phn(id As Integer) As Integer
+        Return 0
+    End Function
+
+    Public Shared Function php(id As Integer) As Single
+        Return 8
+    End Function
+
+    Public Shared Function phq(id As Integer) As Double
+        Return 0
+    End Function
+
+End Class
+
+Public Class NumberConstants
+    Inherits BinaryResources
+End Class
+
+Namespace HelixPile
+    Public Class NumericConstants
+        Inherits Global.BinaryResources
+    End Class
+End Namespace
