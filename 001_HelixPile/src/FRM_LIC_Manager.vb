@@ -128,6 +128,8 @@ Module MOD_MARKS
     Public ShowActivateDialog As Boolean                    'this boolean variable could be used to determine if we should show activation form
 
     Public VerUBS As String
+    Public USBkeyFound As Boolean
+    Public PerformNetworkCheck As Boolean
 
     Public demoUPW As String = "YOUR_DONGLE_PASSWORD"
     Public tempMaxNet As String = "Maximum number of network users has been reached."

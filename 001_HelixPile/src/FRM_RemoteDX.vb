@@ -13,8 +13,10 @@ Public Class FRM_RemoteDX
   Public Changing As Boolean = True
   Public ACtList As List(Of List(Of String))
   Private Fix As Boolean = True
+  Private LicensingOptionsOnline As Integer
+  Private isOnlineLicense As Boolean
 
-  Friend Sub New(ByRef a As LicenseSettings, Optional b As String = "")
+  Friend Sub New(ByRef a As MOD_DeepEXcloud.DXremoteCheck, Optional b As String = "")
     InitializeComponent()
 
 
@@ -37,23 +39,23 @@ Public Class FRM_RemoteDX
 
     FooterLabel.Text = b
 
-    licensingOption = LicensingOptionsToNew(a.LicensingOption)
+    licensingOption = LicensingOptionsToNew(a.LicenseMode)
     ShowDialog()
 
     If getVals = True Then
-      a._LoginUserName = UserNameComboBox.Text
-      a._LoginUserName = a._LoginUserName.TrimStart("M"c)
-      a._LoginUserName = a._LoginUserName.TrimEnd("M"c)
+      a.UserName = UserNameComboBox.Text
+      a.UserName = a.UserName.TrimStart("M"c)
+      a.UserName = a.UserName.TrimEnd("M"c)
 
-      a._LoginPassword = PasswordTextBox.Text
-      a._LoginPassword = a._LoginPassword.TrimStart("M"c)
-      a._LoginPassword = a._LoginPassword.TrimEnd("M"c)
+      a.Pass = PasswordTextBox.Text
+      a.Pass = a.Pass.TrimStart("M"c)
+      a.Pass = a.Pass.TrimEnd("M"c)
 
-      a._ActivationCode = ActivationCodeTextBox.Text
-      a._ActivationCode = a._ActivationCode.TrimStart("M"c)
-      a._ActivationCode = a._ActivationCode.TrimEnd("M"c)
+      a.actCode = ActivationCodeTextBox.Text
+      a.actCode = a.actCode.TrimStart("M"c)
+      a.actCode = a.actCode.TrimEnd("M"c)
 
-      a.LicensingOption = LicensingOptions()
+      a.LicenseMode = LicensingOptions()
       StoreB = False
 
       changelist()
@@ -76,19 +78,19 @@ Public Class FRM_RemoteDX
   End Sub
 
 
-  Private Sub updatefrm(ByRef a As LicenseSettings)
+  Private Sub updatefrm(ByRef a As MOD_DeepEXcloud.DXremoteCheck)
 
-    If a._LoginUserName <> "" Then
-      UserNameComboBox.Text = a._LoginUserName
+    If a.UserName <> "" Then
+      UserNameComboBox.Text = a.UserName
     End If
-    If a._LoginPassword <> "" Then
-      PasswordTextBox.Text = a._LoginPassword
+    If a.Pass <> "" Then
+      PasswordTextBox.Text = a.Pass
     End If
-    If a._ActivationCode <> "" Then
-      ActivationCodeTextBox.Text = a._ActivationCode
+    If a.actCode <> "" Then
+      ActivationCodeTextBox.Text = a.actCode
     End If
-    If a._List IsNot Nothing Then
-      ACtList = a._List
+    If a.EncrList IsNot Nothing Then
+      ACtList = a.EncrList
     End If
 
   End Sub

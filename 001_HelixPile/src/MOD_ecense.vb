@@ -12,6 +12,14 @@ Module MOD_ecense
     Public ServerNameGLOBAL As String
     Public ServerPortGLOBAL As String
     Public MyLicCheck As Boolean
+
+    ''' <summary>
+    ''' FRM_RemoteDX.licensingOption starts at Not_Applicable; any other value means another
+    ''' licensing option was chosen.
+    ''' </summary>
+    Public Enum em_Choice
+        Not_Applicable = 1
+    End Enum
     Public Function CheckSoilSpecial(ByRef LabelRet As String) As Boolean
         
         GeneralLicStatus = ""

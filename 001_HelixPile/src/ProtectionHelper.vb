@@ -424,9 +424,9 @@ Public Class ProtectionHelper
         Dim s1 As String = Nothing
         Dim s2 As String = Nothing
 
-        If NetworkSettings.TempNetSettings() Then
-            s1 = NetworkSettings.c
-            s2 = NetworkSettings.d
+        If MOD_ecense.TempNetSettings() Then
+            s1 = MOD_ecense.ServerNameGLOBAL
+            s2 = MOD_ecense.ServerPortGLOBAL
             xx = connect(s1, s2, cm)
         Else
             If searchRegistry(s1, s2) Then xx = connect(s1, s2, cm)
