@@ -89,15 +89,8 @@ Namespace CBIOS4NET
         End Function
     End Class
 
-    Public MustInherit Class DataObject
-        Public Sub New(id As UShort, memory As RAM, offset As UInteger)
-        End Sub
-    End Class
-
     Public Class DataObjectExpirationDateEx
-        Inherits DataObject
         Public Sub New(id As UShort, memory As RAM, offset As UInteger)
-            MyBase.New(id, memory, offset)
         End Sub
         Public Function Verify(password As Byte()) As Boolean
             Return False
@@ -105,9 +98,7 @@ Namespace CBIOS4NET
     End Class
 
     Public Class CryptoDataObjectMemory
-        Inherits DataObject
         Public Sub New(id As UShort, memory As RAM, offset As UInteger)
-            MyBase.New(id, memory, offset)
         End Sub
         Public Function [Get](password As Byte()) As Byte()
             Throw New CBIOSException("No key is attached.")
@@ -115,9 +106,7 @@ Namespace CBIOS4NET
     End Class
 
     Public Class DataObjectMemory
-        Inherits DataObject
         Public Sub New(id As UShort, memory As RAM, offset As UInteger)
-            MyBase.New(id, memory, offset)
         End Sub
         Public Function GetMemory(length As Integer) As Byte()
             Throw New CBIOSException("No key is attached.")
@@ -125,7 +114,7 @@ Namespace CBIOS4NET
     End Class
 
     Public Class Partition
-        Public Sub Add(item As DataObject)
+        Public Sub Add(item As Object)
         End Sub
         Public Function Connect(box As Cryptobox) As Boolean
             Return False
