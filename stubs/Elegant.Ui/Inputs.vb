@@ -93,9 +93,13 @@ Namespace Elegant.Ui
         Public Property WordWrap As Boolean = True
     End Class
 
-    ''' <summary>Radio buttons of one RadioGroupName in one container act as one group.</summary>
+    ''' <summary>Radio buttons of one RadioGroupName in one container act as one group (so one
+    ''' container may hold several groups): the platform's own grouping by container is turned off.</summary>
     Public Class RadioButton
         Inherits System.Windows.Forms.RadioButton
+
+        Private _clicking As Boolean
+        Private _restoring As Boolean
 
         Public Sub New()
             AutoCheck = False
@@ -107,10 +111,23 @@ Namespace Elegant.Ui
 
         Protected Overrides Sub OnClick(ByVal e As EventArgs)
             Checked = True
-            MyBase.OnClick(e)
+            _clicking = True
+            Try
+                MyBase.OnClick(e)
+            Finally
+                _clicking = False
+            End Try
         End Sub
 
         Protected Overrides Sub OnCheckedChanged(ByVal e As EventArgs)
+            If _restoring Then Return
+            If _clicking AndAlso Not Checked Then
+                ' Mono toggles a radio button whose AutoCheck is off when clicked: a clicked one stays checked
+                _restoring = True
+                Checked = True
+                _restoring = False
+                Return
+            End If
             If Checked AndAlso Parent IsNot Nothing Then
                 For Each c As Control In Parent.Controls
                     Dim r = TryCast(c, RadioButton)
