@@ -30,6 +30,7 @@ Namespace Elegant.Ui
         Private ReadOnly _largeImages As New ControlImages()
         Private ReadOnly _smallImages As New ControlImages()
         Private ReadOnly _screenTip As New ScreenTip()
+        Private _placed As TextImageRelation = TextImageRelation.Overlay
 
         Public Sub New()
             _largeImages.Changed = AddressOf ShowImage
@@ -85,16 +86,23 @@ Namespace Elegant.Ui
         ''' (unless the window set where the image goes).</summary>
         Private Sub ShowImage()
             Dim large = DefaultLargeImage, small = DefaultSmallImage
+            If large Is Nothing AndAlso small Is Nothing Then Return
             Dim useLarge = large IsNot Nothing AndAlso (small Is Nothing OrElse Height >= 56)
             Image = If(useLarge, large, small)
-            If TextImageRelation = TextImageRelation.Overlay AndAlso Text <> "" Then
-                TextImageRelation = If(useLarge, TextImageRelation.ImageAboveText, TextImageRelation.ImageBeforeText)
+            If Text <> "" AndAlso (TextImageRelation = TextImageRelation.Overlay OrElse TextImageRelation = _placed) Then
+                _placed = If(useLarge, TextImageRelation.ImageAboveText, TextImageRelation.ImageBeforeText)
+                TextImageRelation = _placed
             End If
         End Sub
 
         Protected Overrides Sub OnSizeChanged(ByVal e As EventArgs)
             MyBase.OnSizeChanged(e)
-            If DefaultLargeImage IsNot Nothing AndAlso DefaultSmallImage IsNot Nothing Then ShowImage()
+            ShowImage()
+        End Sub
+
+        Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
+            MyBase.OnTextChanged(e)
+            ShowImage()
         End Sub
     End Class
 
