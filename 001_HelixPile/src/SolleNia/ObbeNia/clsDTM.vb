@@ -1,5 +1,5 @@
 Imports HelixPile
-Namespace Global.SolleNia.ObbeNia
+Namespace ObbeNia
 Public Class sDtmTriangleL
     '*************************************************************
     '*      sDtm_Triangle_L  Module

@@ -1,9 +1,8 @@
 Imports HelixPile
-Imports SolleNia.obbeNia
 Imports System.IO
 Imports System.Xml.Serialization
 
-Namespace Global.SolleNia.ObbeNia
+Namespace ObbeNia
 '''<summary>This class takes input from the dataCollector and generates DTMs for paths as needed</summary>
 Public Class deepSectionGenerator
 

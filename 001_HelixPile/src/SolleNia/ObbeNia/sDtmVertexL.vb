@@ -1,5 +1,5 @@
 Imports HelixPile
-Namespace Global.SolleNia.ObbeNia
+Namespace ObbeNia
 
     ''' <summary>
     ''' DTM VERTEX with TAG
