@@ -154,7 +154,7 @@ Partial Friend Class DxfConverter
             importEntities(entR, dxfDoc, "")
 
             For Each lay In entR.layers
-                a.Entities.addlayers(lay)
+                a.Entities.addLayer(lay)
             Next
             entR.layers = a.Entities.layers
             a.addBlockDefinition(blokName, entR)

@@ -15,12 +15,13 @@ Public Class slineType
         Vertices(EndVertexIndex) = New sVertexType
         Vertices(StartVertexIndex) = New sVertexType
     End Sub
-    Public Sub New(ByVal ver1 As sVertexType, ver2 As sVertexType, Optional _layer As String = "0", Optional _col As String = "ByLayer")
+    Public Sub New(ByVal ver1 As sVertexType, ver2 As sVertexType, Optional _layer As String = "0", Optional _col As String = "ByLayer", Optional lType As String = "ByLayer")
         MyBase.New(NameOf(sLineType), "Line")
         Vertices(EndVertexIndex) = ver1.clone
         Vertices(StartVertexIndex) = ver2.clone
         layer = _layer
         color = _col
+        lineType = lType
     End Sub
     Public Sub New(x1 As Double, y1 As Double, x2 As Double, y2 As Double, Optional _layer As String = "0", Optional _col As String = "ByLayer")
         MyBase.New(NameOf(sLineType), "Line")
@@ -57,8 +58,8 @@ Public Class slineType
         End If
         Return True
     End Function
-    Friend Function getEquation() As Equation
-        getEquation = New Equation(Vertices(EndVertexIndex), Vertices(StartVertexIndex))
+    Friend Function getEquation() As sLineEquation
+        getEquation = New sLineEquation(Vertices(EndVertexIndex), Vertices(StartVertexIndex))
     End Function
     Friend Function getMidPoint() As sVertexType
         getMidPoint = New sVertexType((Vertices(EndVertexIndex).X + Vertices(StartVertexIndex).X) / 2, (Vertices(EndVertexIndex).Y + Vertices(StartVertexIndex).Y) / 2, 0)
@@ -123,7 +124,7 @@ Public Class slineType
         Vertices(StartVertexIndex).Z = pp2.Z
     End Sub
     Friend Function calcIntersectionWithLine(ByRef other As slineType) As sVertexType
-        Dim li1, li2 As Equation
+        Dim li1, li2 As sLineEquation
         li1 = getEquation()
         li2 = other.getEquation()
         calcIntersectionWithLine = li1.intersectXY(li2)

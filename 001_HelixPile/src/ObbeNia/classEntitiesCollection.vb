@@ -547,7 +547,7 @@ Public Class classEntitiesCollection
         surf.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
         For Each txt As sTextType In _texts
             If shouldDraw(txt) Then
-                txt.Draw(surf, Me)
+                txt.Draw(surf, Me, 1.0)
             End If
         Next
     End Sub

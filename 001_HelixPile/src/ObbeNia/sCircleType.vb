@@ -362,22 +362,22 @@ Public Class sVertexType
     Friend Function projectOnLine(ByRef refLine As slineType) As sVertexType
         '
         Dim vertX As New sVertexType
-        Dim eq As Equation = refLine.getEquation
+        Dim eq As sLineEquation = refLine.getEquation
         '
-        Dim m As Double = eq.Slope
-        Dim b As Double = eq.Intercept
+        Dim m As Double = eq.k
+        Dim b As Double = eq.a
         '
-        If eq.IsVertical Then
+        If eq.V Then
             '
             vertX.Y = Me.Y
-            vertX.X = eq.Intercept
+            vertX.X = eq.a
         Else
             '
             If m <> vbsDoubleZero Then
                 '
                 Dim b2 As Double = Me.Y + (1.0 / m) * Me.X
                 vertX.X = (b2 - b) / (m + (1.0 / m))
-                vertX.Y = eq.Slope * vertX.X + b
+                vertX.Y = eq.k * vertX.X + b
                 '
             Else
                 vertX.X = Me.X

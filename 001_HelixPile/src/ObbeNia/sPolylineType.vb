@@ -174,8 +174,8 @@ Public Class sPolylineType
             For j = 0 To jmax - 1
                 Dim mylinei As slineType = getSegmentFromIndex(i)
                 Dim mylinej As slineType = xPoly.getSegmentFromIndex(j)
-                Dim ei As LineEquation = mylinei.getEquation
-                Dim ej As LineEquation = mylinej.getEquation
+                Dim ei As sLineEquation = mylinei.getEquation
+                Dim ej As sLineEquation = mylinej.getEquation
                 Dim pi As sVertexType = mylinei.calcIntersectionWithLineContained(mylinej, True, 2)
                 Dim pij As List(Of sVertexType) = New List(Of sVertexType)
                 If Not pi Is Nothing Then
@@ -185,9 +185,9 @@ Public Class sPolylineType
                     If Not (mylinei.Vertices(0).checkCoincidence(mylinej.Vertices(0), True, BinaryResources.GetDouble(677)) Or mylinei.Vertices(0).checkCoincidence(mylinej.Vertices(1), True, BinaryResources.GetDouble(677)) Or
                     mylinei.Vertices(1).checkCoincidence(mylinej.Vertices(0), True, BinaryResources.GetDouble(677)) Or mylinei.Vertices(1).checkCoincidence(mylinej.Vertices(1), True, BinaryResources.GetDouble(677))) Then
 
-                        If ei.Slope = 0.0 And ej.Slope = 0.0 And (ei.IsVertical Or ej.IsVertical) = False Then
+                        If ei.k = 0.0 And ej.k = 0.0 And (ei.V Or ej.V) = False Then
                             '  controllo se le rette sono a quota omogenea
-                            If Math.Abs(ei.Intercept - ej.Intercept) < BinaryResources.GetDouble(241) Then
+                            If Math.Abs(ei.a - ej.a) < BinaryResources.GetDouble(241) Then
                                 Dim maxEstremoMinimo = Math.Min(mylinej.Vertices(0).X, mylinej.Vertices(1).X)
                                 Dim minEstremoMassimo = Math.Max(mylinej.Vertices(0).X, mylinej.Vertices(1).X)
                                 If maxEstremoMinimo < mylinei.Vertices(0).X And mylinei.Vertices(0).X <= minEstremoMassimo = True Then
