@@ -7,7 +7,7 @@ Public Class sPointerType
     Friend Y As Double
     Private mouseEvent As System.Windows.Forms.MouseEventArgs
 
-    Private coordinateSystem As DrawingTransform
+    Private coordinateSystem As DrawingLimits
 
     Friend _hasSnap As Boolean
     Friend _snapX As Double
@@ -52,12 +52,12 @@ Public Class sPointerType
 
     Sub New()
 
-        coordinateSystem = New DrawingTransform
+        coordinateSystem = New DrawingLimits
         ReDim _widgetFlags(NumberConstants.GetInt(2) - 1)
 
     End Sub
 
-    Friend Sub setCoordsByMouse(ByVal e As System.Windows.Forms.MouseEventArgs, ByRef c As DrawingTransform)
+    Friend Sub setCoordsByMouse(ByVal e As System.Windows.Forms.MouseEventArgs, ByRef c As DrawingLimits)
 
         mouseEvent = e
 
