@@ -1,5 +1,5 @@
 ' Replacement for the netDxf drawing-file library (not the real library): reads ASCII DXF into a
-' DxfDocument: layers (TABLES), user blocks (BLOCKS), layouts (OBJECTS) and the LINE, LWPOLYLINE,
+' DxfDocument: view centre and height (HEADER), layers (TABLES), user blocks (BLOCKS), layouts (OBJECTS) and the LINE, LWPOLYLINE,
 ' POLYLINE/VERTEX, CIRCLE, ARC, TEXT, POINT and INSERT entities. Other entities are skipped.
 Namespace Global.netDxf
 
@@ -39,6 +39,7 @@ Namespace Global.netDxf
                     Dim name As String = Value
                     pos += 1
                     Select Case name
+                        Case "HEADER" : ReadHeader()
                         Case "TABLES" : ReadTables()
                         Case "BLOCKS" : ReadBlocks()
                         Case "ENTITIES" : ReadEntities(Nothing)
@@ -89,6 +90,25 @@ Namespace Global.netDxf
             Next
             Return def
         End Function
+
+        ''' <summary>Reads the view centre and height; other header variables are skipped.</summary>
+        Private Sub ReadHeader()
+            While pos < codes.Count AndAlso Not (Code = 0 AndAlso Value = "ENDSEC")
+                If Code = 9 AndAlso (Value = "$VIEWCTR" OrElse Value = "$VIEWSIZE") Then
+                    Dim name = Value
+                    Dim r As New List(Of KeyValuePair(Of Integer, String))
+                    pos += 1
+                    While pos < codes.Count AndAlso Code <> 9 AndAlso Code <> 0
+                        r.Add(New KeyValuePair(Of Integer, String)(Code, Value))
+                        pos += 1
+                    End While
+                    If name = "$VIEWCTR" Then doc.Viewport.ViewCenter = New Vector2(Num(r, 10), Num(r, 20)) Else doc.Viewport.ViewHeight = Num(r, 40, 1)
+                Else
+                    pos += 1
+                End If
+            End While
+            pos += 1
+        End Sub
 
         Private Sub ReadTables()
             While pos < codes.Count AndAlso Not (Code = 0 AndAlso Value = "ENDSEC")
