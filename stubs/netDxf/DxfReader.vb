@@ -1,6 +1,7 @@
 ' Replacement for the netDxf drawing-file library (not the real library): reads ASCII DXF into a
-' DxfDocument: view centre and height (HEADER), layers (TABLES), user blocks (BLOCKS), layouts (OBJECTS) and the LINE, LWPOLYLINE,
-' POLYLINE/VERTEX, CIRCLE, ARC, TEXT, POINT and INSERT entities. Other entities are skipped.
+' DxfDocument: view centre and height (HEADER), layers (TABLES), user blocks (BLOCKS), layouts
+' (OBJECTS) and the LINE, LWPOLYLINE, POLYLINE/VERTEX, CIRCLE, ARC, TEXT, POINT and INSERT
+' entities. Other entities are skipped.
 Namespace Global.netDxf
 
     Friend Class DxfReader
