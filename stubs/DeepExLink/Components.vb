@@ -15,6 +15,11 @@ Namespace Global.DeepExLink
     <Serializable>
     Public Class ConcreteTypeDx
         Inherits FlexibleComponentDx
+
+        Public Enum ConcreteType
+            Generic
+            Polygon
+        End Enum
         Public Property Type As Integer
         Public Property H As Double
         Public Property Bf As Double
@@ -156,6 +161,10 @@ Namespace Global.DeepExLink
     <Serializable>
     Public Class BeamSectionDx
         Inherits DeepExEntity
+
+        Public Enum SectionType
+            Rectangular
+        End Enum
         Public Property Type As Integer
         Public Property H As Double
         Public Property Bf As Double

@@ -70,16 +70,26 @@ Namespace Global.DeepExLink
 
     <Serializable>
     Public Class Polyline3D
-        Public Property Vertices As New List(Of PolylineVertexDx)
+        Public Property VertexList As New List(Of PolylineVertexDx)
+        Public Property isClosed As Boolean
+
+        Public Sub AddVertex(ByVal point As Vertex)
+            VertexList.Add(New PolylineVertexDx With {.x = point.x, .y = point.y})
+        End Sub
+
+        Public Sub AddVertexList(ByVal points As IEnumerable(Of Vertex))
+            For Each p In points
+                AddVertex(p)
+            Next
+        End Sub
     End Class
 
     ''' <summary>A named node of the model.</summary>
     <Serializable>
     Public Class NodeDx
-        Inherits DeepExEntity
-        Public Property x As Double
-        Public Property y As Double
-        Public Property z As Double
+        Inherits Vertex
+        Public Property Tag As String = ""
+        Public Property Name As String = ""
     End Class
 
 End Namespace

@@ -32,6 +32,12 @@ Namespace Global.DeepExLink
             Return project
         End Function
 
+        ''' <summary>Gives a read project what it needs: a site model, and the database for look-ups.</summary>
+        Public Sub AuditAndFix()
+            If SiteModelList.Count = 0 Then SiteModelList.Add(New SiteModelDx())
+            RegenerateDictionaries()
+        End Sub
+
         ''' <summary>Points the entities' look-ups at this project's database.</summary>
         Public Sub RegenerateDictionaries()
             DeepExEntity.dbRef = GlobalProjectDB
@@ -74,11 +80,12 @@ Namespace Global.DeepExLink
         End Sub
 
         Public Sub AddNode(ByVal node As NodeDx)
-            Put(NodeList, node)
+            NodeList.RemoveAll(Function(n) n.Tag = node.Tag)
+            NodeList.Add(node)
         End Sub
 
         Public Function GetNodeByTag(ByVal tag As String) As NodeDx
-            Return ByTag(NodeList, tag)
+            Return NodeList.FirstOrDefault(Function(n) n.Tag = tag)
         End Function
 
         Public Sub ResetNodes()
@@ -161,7 +168,11 @@ Namespace Global.DeepExLink
         Public Property FootingsList As New List(Of FootingsDx)
         Public Property BuildingsList As New List(Of BuildingDx)
         Public Property BearingPlatesList As New List(Of BearingPlateDX)
-        Public Property TopoPoints As New List(Of Object)
+        Public Property PointCollections As New List(Of PointCollectionDx)
+        Public Property Soils As New List(Of SoilTypeDx)
+        Public Property Borings As New List(Of BoringDx)
+        Public Property ResultGraphs As New List(Of GraphDx)
+        Public Property TunnelNetworks As New List(Of TunnelNetworkDx)
 
         Public Function CreateNewStage(ByVal stageTag As String, ByVal stageName As String) As StageDx
             Dim stage As New StageDx With {.Tag = stageTag, .Name = stageName}
@@ -216,9 +227,118 @@ Namespace Global.DeepExLink
             BearingPlatesList.Add(plate)
         End Sub
 
-        Public Sub AddTopoPointCollection(ByVal points As IEnumerable)
-            TopoPoints.AddRange(points.Cast(Of Object)())
+        ''' <summary>Keeps a collection of topographic points as given; the last one added is the active one.</summary>
+        Public Sub AddTopoPointCollection(ByVal points As Object)
+            PointCollections.Add(New PointCollectionDx With {.Points = points})
         End Sub
+
+        Public ReadOnly Property ActivePoints As PointCollectionDx
+            Get
+                Return PointCollections.LastOrDefault()
+            End Get
+        End Property
+
+        Public Sub ResetPoints()
+            PointCollections.Clear()
+        End Sub
+
+        Public Sub ClearAllSurfaces()
+            For Each s In StagesList
+                s.Surfaces.Clear()
+                s.SurfaceSections.Clear()
+            Next
+        End Sub
+
+        Public Sub ResetWallPerimeters()
+            WallPerimeters.Clear()
+        End Sub
+
+        Public Sub ResetSupports()
+            SupportsList.Clear()
+        End Sub
+
+        Public Sub ResetWales()
+            WalesList.Clear()
+        End Sub
+
+        Public Sub ResetFootings()
+            FootingsList.Clear()
+        End Sub
+
+        Public Sub ResetBuildings()
+            BuildingsList.Clear()
+        End Sub
+
+        Public Sub ResetBearingPlateTypes()
+            BearingPlatesList.Clear()
+        End Sub
+
+        Public Function GetBearingPlateType(ByVal tag As String) As BearingPlateDX
+            Return BearingPlatesList.FirstOrDefault(Function(p) p.Tag = tag)
+        End Function
+
+        Public Sub AddSoil(ByVal soil As SoilTypeDx)
+            Soils.Add(soil)
+        End Sub
+
+        Public Sub AddBoring(ByVal boring As BoringDx)
+            Borings.Add(boring)
+        End Sub
+
+        ''' <summary>Clears the borings and the soils they refer to.</summary>
+        Public Sub ResetBorings()
+            Borings.Clear()
+            Soils.Clear()
+        End Sub
+
+        Public Sub AddResultsGraph(ByVal graph As GraphDx)
+            ResultGraphs.Add(graph)
+        End Sub
+
+        Public Sub ResetResultGraphs()
+            ResultGraphs.Clear()
+        End Sub
+
+        Public Sub AddTunnelNetwork(ByVal network As TunnelNetworkDx)
+            TunnelNetworks.Add(network)
+        End Sub
+
+        Public Sub ResetTunnels()
+            TunnelNetworks.Clear()
+        End Sub
+
+        Public Function GetWaleSegmentByTag(ByVal tag As String) As WaleSegmentDx
+            Return WalesList.FirstOrDefault(Function(w) w.Tag = tag)
+        End Function
+
+        Public Function GetWaleConnectedAtStart(ByVal wale As WaleSegmentDx) As WaleSegmentDx
+            Return GetWaleSegmentByTag(wale.ConnectionTagStart)
+        End Function
+
+        Public Function GetWaleConnectedAtEnd(ByVal wale As WaleSegmentDx) As WaleSegmentDx
+            Return GetWaleSegmentByTag(wale.ConnectionTagEnd)
+        End Function
+
+        ''' <summary>The turn in plan from the wale at the start to this one, in degrees within (-180, 180]; 0 without one.</summary>
+        Public Function GetWaleAngleFromPreviousNormalized(ByVal wale As WaleSegmentDx) As Double
+            Dim previous = GetWaleConnectedAtStart(wale)
+            If previous Is Nothing Then Return 0
+            Return Normalized(wale.Transform.Rotation.z - previous.Transform.Rotation.z)
+        End Function
+
+        ''' <summary>The turn in plan from this wale to the one at its end, in degrees within (-180, 180]; 0 without one.</summary>
+        Public Function GetWaleAngleToNextNormalized(ByVal wale As WaleSegmentDx) As Double
+            Dim nextWale = GetWaleConnectedAtEnd(wale)
+            If nextWale Is Nothing Then Return 0
+            Return Normalized(nextWale.Transform.Rotation.z - wale.Transform.Rotation.z)
+        End Function
+
+        Private Shared Function Normalized(ByVal angleDeg As Double) As Double
+            Dim a = angleDeg Mod 360.0
+            If a > 180.0 Then a -= 360.0
+            If a <= -180.0 Then a += 360.0
+            Return a
+        End Function
 
         Public Sub SetSupportActiveStagesByIndex(ByVal support As SupportDx, ByVal stages As List(Of Integer))
             support.ActiveStages = stages
@@ -235,6 +355,12 @@ Namespace Global.DeepExLink
         Public Sub SetBuildingActiveStagesByIndex(ByVal building As BuildingDx, ByVal stages As List(Of Integer))
             building.ActiveStages = stages
         End Sub
+    End Class
+
+    ''' <summary>A collection of topographic points, kept as given.</summary>
+    <Serializable>
+    Public Class PointCollectionDx
+        Public Property Points As Object
     End Class
 
     <Serializable>
@@ -266,8 +392,14 @@ Namespace Global.DeepExLink
         Public Property WallDepthRight As Double
         Public Property SectionItems As New List(Of SurfaceSectionItemDx)
 
+        ''' <summary>A ground line of the section, capped at its ends or not.</summary>
         <Serializable>
         Public Class SurfaceSectionItemDx
+            Public Property SurfaceCategory As Integer
+            Public Property Positioning As Integer
+            Public Property CapStart As Boolean
+            Public Property CapEnd As Boolean
+            Public Property SurfaceLine As New Polyline3D()
         End Class
     End Class
 
@@ -331,7 +463,24 @@ Namespace Global.DeepExLink
         Public Property ConnectionTypeEnd As Integer
         Public Property OffsetStart As Double
         Public Property OffsetEnd As Double
+        Public Property AngleStartHor As Double
+        Public Property AngleEndHor As Double
         Public Property isRotated As Boolean
+
+        ''' <summary>The width across the wale measured along a line turned by the angle (degrees) from its normal.</summary>
+        Public Function GetAngledWidth(ByVal angleDeg As Double) As Double
+            Dim c = Math.Abs(Math.Cos(angleDeg * Math.PI / 180.0))
+            Return If(c < 0.000001, Dimension.y, Dimension.y / c)
+        End Function
+
+        ''' <summary>How much longer the far face is than the axis where the start is cut at AngleStartHor.</summary>
+        Public Function GetExtraLengthStart() As Double
+            Return Dimension.y * Math.Abs(Math.Tan(AngleStartHor * Math.PI / 180.0))
+        End Function
+
+        Public Function GetExtraLengthEnd() As Double
+            Return Dimension.y * Math.Abs(Math.Tan(AngleEndHor * Math.PI / 180.0))
+        End Function
 
         Public Sub SetupByNodesAndAzimuth(ByVal start As Vertex, ByVal azimuthDeg As Double, ByVal length As Double, ByVal b As Double, ByVal h As Double)
             Transform.Position = start.Clone()
@@ -343,6 +492,12 @@ Namespace Global.DeepExLink
     <Serializable>
     Public Class WaleSectionDx
         Inherits DeepExEntity
+
+        Public Enum waletype
+            BeamSection
+            OneDistance
+            HydraulicSection
+        End Enum
         Public Property Type As Integer
         Public Property BeamCount As Integer
         Public Property Clearance As Double
@@ -357,7 +512,7 @@ Namespace Global.DeepExLink
 
     <Serializable>
     Public Class SlabTypeDx
-        Inherits DeepExEntity
+        Inherits FlexibleComponentDx
         Public Property Type As Integer
         Public Property Dimension As New Vertex()
         Public Property CustomGeneratorLine As Polyline3D
@@ -380,7 +535,7 @@ Namespace Global.DeepExLink
 
         Public Sub AddPerimeterByVertexList(ByVal points As List(Of Vertex))
             Dim line As New Polyline3D()
-            line.Vertices.AddRange(points.Select(Function(p) New PolylineVertexDx With {.x = p.x, .y = p.y}))
+            line.AddVertexList(points)
             Perimeters.Add(line)
         End Sub
     End Class
@@ -485,8 +640,8 @@ Namespace Global.DeepExLink
     End Class
 
     ''' <summary>
-    ''' One axis of values. With hasBeforeAfterValues the values come in pairs (the value just before
-    ''' and just after each point), so point i has GetValue(i) and GetAfterValue(i).
+    ''' One axis of values. With hasBeforeAfterValues each point has a value just before it and one
+    ''' just after it (e.g. a shear jump at a support): GetValue(i) and GetAfterValue(i).
     ''' </summary>
     <Serializable>
     Public Class GraphAxisDx
@@ -498,17 +653,19 @@ Namespace Global.DeepExLink
         Public Property hasUniqueValues As Boolean
         Public Property hasBeforeAfterValues As Boolean
         Public Property Values As New List(Of Double)
+        Public Property AfterValues As New List(Of Double)
 
-        Public Sub SetValues(ByVal newValues As IEnumerable(Of Double))
+        Public Sub SetValues(ByVal newValues As IEnumerable(Of Double), Optional ByVal afterValues As IEnumerable(Of Double) = Nothing)
             Values = newValues.ToList()
+            Me.AfterValues = If(afterValues Is Nothing, New List(Of Double), afterValues.ToList())
         End Sub
 
         Public Function GetValue(ByVal i As Integer) As Double
-            Return If(hasBeforeAfterValues, Values(2 * i), Values(i))
+            Return Values(i)
         End Function
 
         Public Function GetAfterValue(ByVal i As Integer) As Double
-            Return If(hasBeforeAfterValues, Values(2 * i + 1), Values(i))
+            Return If(i < AfterValues.Count, AfterValues(i), Values(i))
         End Function
     End Class
 

@@ -190,6 +190,10 @@ Namespace Global.DeepExLink
         Public Property isItemsIndependent As Boolean
         Public Property WallItems As New List(Of WallSectionItemDx)
 
+        Public Function getTag() As String
+            Return Tag
+        End Function
+
         Public Sub AddWallItem(ByVal item As WallSectionItemDx)
             WallItems.Add(item)
         End Sub
