@@ -111,6 +111,8 @@ Namespace Global.Microsoft.Office.Interop.Word
         Public Sub SaveAs(ByVal FileName As Object)
             Dim lines As New List(Of String)
             For Each s In {Header, Body, Footer}
+                ' an untouched header or footer (one empty paragraph) is left out
+                If s IsNot Body AndAlso s.Paragraphs.Count = 1 AndAlso s.Paragraphs(0) = "" Then Continue For
                 lines.AddRange(s.Paragraphs)
             Next
             IO.File.WriteAllLines(CStr(FileName), lines, Text.Encoding.UTF8)
