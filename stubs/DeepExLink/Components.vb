@@ -4,8 +4,12 @@
 
 Namespace Global.DeepExLink
 
-    ''' <summary>A part placed along its parent.</summary>
+    ''' <summary>A part placed along its parent. The kinds are named for XML so a component list reads back.</summary>
     <Serializable>
+    <Global.System.Xml.Serialization.XmlInclude(GetType(ConcreteTypeDx)), Global.System.Xml.Serialization.XmlInclude(GetType(BeamTypeDx)),
+     Global.System.Xml.Serialization.XmlInclude(GetType(HydraulicComponentDx)), Global.System.Xml.Serialization.XmlInclude(GetType(LaggingTypeDx)),
+     Global.System.Xml.Serialization.XmlInclude(GetType(SheetTypeDx)), Global.System.Xml.Serialization.XmlInclude(GetType(RebarCollectionDx)),
+     Global.System.Xml.Serialization.XmlInclude(GetType(SlabTypeDx))>
     Public Class FlexibleComponentDx
         Inherits DeepExEntity
         Public Property DistanceFromStart As Double

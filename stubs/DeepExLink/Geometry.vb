@@ -7,6 +7,7 @@ Namespace Global.DeepExLink
 
     ''' <summary>A point or a size in three directions.</summary>
     <Serializable>
+    <Global.System.Xml.Serialization.XmlInclude(GetType(NodeDx)), Global.System.Xml.Serialization.XmlInclude(GetType(PolylineVertexDx))>
     Public Class Vertex
         Public Property x As Double
         Public Property y As Double
