@@ -217,7 +217,7 @@ Module AreaLoads
             Next
         End Sub
 
-        Public Function GetArea(ByRef F1 As Footing)
+        Public Function GetArea(ByRef F1 As FootingModule.Footing)
             Dim X() As Double
             Dim Y() As Double
             Me.GetPerimeterPTS(X, Y, F1)
@@ -225,7 +225,7 @@ Module AreaLoads
 
         End Function
 
-        Public Sub GetPerimeterPTS(ByRef x() As Double, ByRef y() As Double, ByRef F As Footing)
+        Public Sub GetPerimeterPTS(ByRef x() As Double, ByRef y() As Double, ByRef F As FootingModule.Footing)
             If Me.IsFullAreaLoad = True Then
                 F.GeneratePathPTS(x, y, True, False)
             Else

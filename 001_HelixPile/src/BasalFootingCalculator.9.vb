@@ -1,6 +1,6 @@
 Partial Module BasalFootingCalculator
-    Function Calculate_Dbase(ByRef proj As ProjectModel, ByRef bNum As Integer, ByRef scrnB As WallSolver, ByVal linkSet As Boring, ByRef bdry As StageSettings, ByRef bdry_R As StageSettings, ByRef Stressarr As AnalysisOptions, ByRef Stressarr_R As ProjectInfo2,
-                             ByRef SoilsList As List(Of SoilLayer2), ByRef Strata As SoilCodeSet, ByRef WallLinkSet As DesignSection, ByRef useEqBoreComplicated As Boolean, ByRef Msg As String,
+    Function Calculate_Dbase(ByRef proj As ProjectModel, ByRef bNum As Integer, ByRef scrnB As WallSolver, ByVal linkSet As BoringHelpers.Boring, ByRef bdry As StageSettings, ByRef bdry_R As StageSettings, ByRef Stressarr As FlowBoundaryHelpers.AnalysisOptions, ByRef Stressarr_R As ProjectInfoHelper.ProjectInfo2,
+                             ByRef SoilsList As List(Of EarthPressure.SoilLayer2), ByRef Strata As SoilCodeSet, ByRef WallLinkSet As SummaryTableBuilder.DesignSection, ByRef useEqBoreComplicated As Boolean, ByRef Msg As String,
                              ByRef shortMsg As String, ByRef showText As Boolean, ByRef BrowserTxt As FractionBuilder, ByRef wNum As Integer) As Double
 
         '-----------------------------First, Create the 1D Equivalent Soil Boring-----------------------------

@@ -2,7 +2,7 @@ Partial Module BoreholeImport
 
     Partial Public Class BoreholeRowExtractor
 
-        Public Function ImportPileNonHelicalSection(ByRef Sec As PileRecord, ByRef lpSection As PileRenderer, ByRef sSoilProf As Boring, ByRef IdConc As Integer) As Object
+        Public Function ImportPileNonHelicalSection(ByRef Sec As PileRecord, ByRef lpSection As PileRenderer, ByRef sSoilProf As BoringHelpers.Boring, ByRef IdConc As Integer) As Object
 
             Dim AutoEstimateElasticProperties As Boolean = True
 

@@ -459,7 +459,7 @@ Module MOD_BoreholeSample
         ''' Scales every length-type field by the conversion factor in place, so calling this twice
         ''' applies the factor twice. For example, with u.L = 2, a StartDepth of 1.5 becomes 3.
         ''' </summary>
-        Sub ModifyUnits(ByRef u As UnitConversion, ByVal DoRound As Boolean)
+        Sub ModifyUnits(ByRef u As ModMain.UnitConversion, ByVal DoRound As Boolean)
             StartDepth *= u.L
             EndDepth *= u.L
             EndDistanceNoData *= u.L

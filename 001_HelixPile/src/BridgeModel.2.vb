@@ -52,7 +52,7 @@ Friend Class BridgeModel
     ''' 22.4 and 14.2. Bent and cap beam coordinates here are about the origin, not the pier
     ''' station. Each pier gets two bents, a pile cap under each bent and one common cap.
     ''' </summary>
-    Public Sub createDefaultNEW(ByVal DS As DesignSection)
+    Public Sub createDefaultNEW(ByVal DS As SummaryTableBuilder.DesignSection)
         clear()
         Me.modifyPosition(0, 0, 0)
         Dim loc As New List(Of Double)()
@@ -162,7 +162,7 @@ Friend Class BridgeModel
     ''' but the abutments are only moved and given new connections. Coordinates here are taken
     ''' from the deck at each pier station.
     ''' </summary>
-    Public Sub createDefaultMultipleBeam(ByVal DS As DesignSection)
+    Public Sub createDefaultMultipleBeam(ByVal DS As SummaryTableBuilder.DesignSection)
         modifyPosition(0, 0, 0)
         Dim loc As New List(Of Double)()
 
@@ -412,7 +412,7 @@ Friend Class BridgeModel
     ''' through the deck, the piers and then the abutments, so numbering follows that order.
     ''' createFoundationFiles runs only after the file is closed.
     ''' </summary>
-    Public Sub TclModelCreationNEW(ByRef stg As Integer, ByRef DS As DesignSection, ByRef DSindex As Integer, ByRef tempSoils As List(Of soil), ByVal url As String, Optional ByVal ModalProperties As Boolean = False)
+    Public Sub TclModelCreationNEW(ByRef stg As Integer, ByRef DS As SummaryTableBuilder.DesignSection, ByRef DSindex As Integer, ByRef tempSoils As List(Of soil), ByVal url As String, Optional ByVal ModalProperties As Boolean = False)
 
         FileSystem.FileOpen(1, url & "/BridgeModel.tcl", OpenMode.Output)
         Dim counter As Integer = 1
@@ -623,7 +623,7 @@ Friend Class BridgeModel
         Next
         Exit Sub
     End Sub
-    Public Sub design(ByRef ds As DesignSection, ByRef pileanalyzer As PileAnalysisCalculator)
+    Public Sub design(ByRef ds As SummaryTableBuilder.DesignSection, ByRef pileanalyzer As PileAnalysisCalculator)
         For i = 0 To pierComponents.Count - 1
             pierComponents(i).Design(ds, pileanalyzer, False)
         Next

@@ -5,7 +5,7 @@ Partial Module BuildingModel
     Partial Public Class Column
 
 #Region "Modify units"
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             ModifyUnits_STRMaterial(Material, U, DoRound)
             Dim mxP As Integer = BottomPoints.GetUpperBound(0)
             For p = 0 To mxP
@@ -320,7 +320,7 @@ Partial Module BuildingModel
 
 #Region "Modify units"
 
-        Public Sub ModifyUnits_BuildingBeam(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits_BuildingBeam(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             ModifyUnits_BuildingSection(Me.SEC, U, DoRound)
             ModifyUnits_STRMaterial(Me.Material, U, DoRound)
             Dim mxG As Integer = Me.StartRestraints.GetUpperBound(0)

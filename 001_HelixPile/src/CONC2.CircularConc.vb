@@ -566,7 +566,7 @@ Friend Class ConcreteOctaSec
         Return Me.DetailedSectionYY
     End Function
 
-    Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+    Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
 
         ' Converts the design section first, then reloads the fields from it. Ieq and Aeq keep
         ' their old values until getI or getA runs again.

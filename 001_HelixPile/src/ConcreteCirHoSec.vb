@@ -444,7 +444,7 @@ Friend Class ConcreteCirHoSec
     Public Function getDetailedSectionYY()
         Return Me.DetailedSectionYY
     End Function
-    Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+    Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
         Me.SectionConcreteSection.ModifyUnits(U, DoRound)
         ' Converts the concrete section first and then copies the converted values back, so the
         ' fields and the concrete section agree.

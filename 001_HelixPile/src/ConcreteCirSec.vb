@@ -778,7 +778,7 @@ Friend Class ConcreteCirSec
 
     End Function
 
-    Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+    Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
         ' Units are converted on the library section first, then copied back into the fields, so
         ' both end up in the same units.
         SectionConcreteSection.ModifyUnits(U, DoRound)

@@ -719,7 +719,7 @@ Friend Class ConcreteRecSec
         Return Me.DetailedSectionYY
 
     End Function
-    Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+    Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
         SectionConcreteSection.ModifyUnits(U, DoRound)
         ' Units are converted on the derived section and then read back. Only the fields mapped in
         ' ParametrizationFromConcreteSection change.

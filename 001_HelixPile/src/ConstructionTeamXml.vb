@@ -38,7 +38,7 @@ Partial Module ConstructionTeamXml
 
     End Sub
 
-    Public Sub Set_Default_Dates(ByRef stages As List(Of StageSettings), ByRef section As DesignSection)
+    Public Sub Set_Default_Dates(ByRef stages As List(Of StageSettings), ByRef section As SummaryTableBuilder.DesignSection)
         ' Stage Time Schedule
 
         Dim I, lastStage As Integer

@@ -2,7 +2,7 @@ Partial Module SummaryTableBuilder
     Public Sub UpdateExcavationStages(ByRef MyCase As DesignSection,
                                        ByRef g As Graphics,
                                        ByRef PanelWidth As Integer, ByRef PanelHeight As Integer,
-                                       ByRef Stg As StageSettings, ByRef Prj As ProjectInfo2, ByRef Sc As GraphSettings, ByRef IndexToStage As Integer, ByVal x0 As Integer,
+                                       ByRef Stg As StageSettings, ByRef Prj As ProjectInfoHelper.ProjectInfo2, ByRef Sc As GraphSettings, ByRef IndexToStage As Integer, ByVal x0 As Integer,
                                        ByVal y0 As Integer, ByVal Update As Boolean, ByVal WithWaterContents As Boolean,
                                        ByRef DrawThisStage As Boolean, ByRef ShowTheseStages() As Boolean,
                                        ByRef MaxDepth As Integer,

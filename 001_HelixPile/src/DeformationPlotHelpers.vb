@@ -28,7 +28,7 @@ Partial Module DeformationPlotHelpers
             Next
         End Sub
 
-        Sub CalculatePileCapSummary(ByRef footing As Footing)
+        Sub CalculatePileCapSummary(ByRef footing As FootingModule.Footing)
 
             Summary.a = 0.0#
             Summary.b = 0.0#
@@ -162,7 +162,7 @@ Partial Module DeformationPlotHelpers
 
         End Sub
 
-        Public Sub SetPileCapOverallAxialCapacity(ByRef footing As Footing)
+        Public Sub SetPileCapOverallAxialCapacity(ByRef footing As FootingModule.Footing)
 
             footing.RES.Axial.MaxSlabStress = 0.0#
             footing.RES.Axial.MinSlabStress = 0.0#
@@ -226,7 +226,7 @@ Partial Module DeformationPlotHelpers
         ''' angle. The angle goes through ToRadians, so it is in degrees: a pile at 90 adds its full
         ''' value, one at 60 adds 0.866 of it (100 becomes 86.6). With no piles the totals stay 0.
         ''' </summary>
-        Public Sub SetPileCapOverallAxialCapacity(ByRef footing As Footing, ByRef stage As Integer, ByRef results As PileCapResults)
+        Public Sub SetPileCapOverallAxialCapacity(ByRef footing As FootingModule.Footing, ByRef stage As Integer, ByRef results As PileCapResults)
 
             results.Stages(stage).ac = 0.0#
             results.Stages(stage).ad = 0.0#

@@ -32,7 +32,7 @@ Public Class FEfoundationslab3D
     Public graphicObject3D As New GraphicsObjectInt 'visualisation
     Public PileCapResults As New PileCapResults3D
     Friend Sub New(ByVal perimeter As List(Of MeshNode3D),
-                   ByRef DS As DesignSection,
+                   ByRef DS As SummaryTableBuilder.DesignSection,
                    ByRef xc As Double,
                    ByRef yc As Double,
                    ByRef zc As Double,
@@ -82,7 +82,7 @@ Public Class FEfoundationslab3D
     ''' area-load outline to the mesh as embedded entities, so the mesh has nodes and edges
     ''' where the loads act.
     ''' </summary>
-    Friend Sub addMesh(ByRef mesh3d As Gmsh3D, ByRef DS As DesignSection)
+    Friend Sub addMesh(ByRef mesh3d As Gmsh3D, ByRef DS As SummaryTableBuilder.DesignSection)
         ' These arrays stay open here, with no repeated first point. ConstructModel rebuilds
         ' them closed.
         ReDim xp(perimeter.Count - 1)

@@ -16,7 +16,7 @@ Public Class FRM_3DVIEW
     Dim reversebarbool As Boolean = True
     Dim viewUp As New point3d(0, 0, 1, 0)
     Dim tarscale As Double = 1
-    Dim currentfooting As Footing
+    Dim currentfooting As FootingModule.Footing
     Dim currentStage As Integer
     Dim bar3D As colorbarGraphics3d
 
@@ -278,7 +278,7 @@ Public Class FRM_3DVIEW
         End If
 
     End Sub
-    Friend Sub renderMNQpiles(ByRef pileFooting As Footing, ByRef currentds As Integer)
+    Friend Sub renderMNQpiles(ByRef pileFooting As FootingModule.Footing, ByRef currentds As Integer)
 
         For jpile = 0 To pileFooting.Piles.Count - 1
             If pileFooting.Piles(jpile).pile.record.Forces Is Nothing Then

@@ -70,7 +70,7 @@ Public Class FRM_AI_CHAT
         End If
     End Sub
 
-    Private Function GetCalibratedSoilsToCurrentUnitSystem(ByRef soils As List(Of SoilLayer2), ByRef GridUnitSystem As Integer, Optional CurrentProjectUnitSystem As Integer = 2) As List(Of SoilLayer2)
+    Private Function GetCalibratedSoilsToCurrentUnitSystem(ByRef soils As List(Of EarthPressure.SoilLayer2), ByRef GridUnitSystem As Integer, Optional CurrentProjectUnitSystem As Integer = 2) As List(Of EarthPressure.SoilLayer2)
         If GridUnitSystem = CurrentProjectUnitSystem Then Return soils
         Dim convfactor = DetermineUnitConvertor(GridUnitSystem, CurrentProjectUnitSystem)
         Dim ResSoils As New List(Of SoilLayer2)
@@ -80,7 +80,7 @@ Public Class FRM_AI_CHAT
         Next
         Return ResSoils
     End Function
-    Private Function GetCalibratedSoilToCurrentUnitSystem(ByRef soil As SoilLayer2, ByRef GridUnitSystem As Integer, Optional CurrentProjectUnitSystem As Integer = 2) As SoilLayer2
+    Private Function GetCalibratedSoilToCurrentUnitSystem(ByRef soil As EarthPressure.SoilLayer2, ByRef GridUnitSystem As Integer, Optional CurrentProjectUnitSystem As Integer = 2) As EarthPressure.SoilLayer2
         If GridUnitSystem = CurrentProjectUnitSystem Then Return soil
         Dim convfactor = DetermineUnitConvertor(GridUnitSystem, CurrentProjectUnitSystem)
         Dim ResSoil = soil.Clone(False, False)
@@ -277,7 +277,7 @@ Public Class FRM_AI_CHAT
     End Sub
 
 #Region "Soil Adjustment"
-    Private Function getSoils(ByRef proj As ProjectModel) As List(Of SoilLayer2)
+    Private Function getSoils(ByRef proj As ProjectModel) As List(Of EarthPressure.SoilLayer2)
         Dim bd As DesignSection = proj.DesignSections(SelectedLoadCase)
         Dim bi As Boring = proj.Borings(bd.BoringIndex)
         Dim SoilProfileNAMEs As New List(Of SoilLayer2)
@@ -288,7 +288,7 @@ Public Class FRM_AI_CHAT
     End Function
 
 
-    Private Sub SetSoils(ByRef proj As ProjectModel, ByRef Soils As List(Of SoilLayer2))
+    Private Sub SetSoils(ByRef proj As ProjectModel, ByRef Soils As List(Of EarthPressure.SoilLayer2))
         Dim bd As DesignSection = proj.DesignSections(SelectedLoadCase)
         Dim bi As Boring = proj.Borings(bd.BoringIndex)
         For i = 0 To bi.Layers.Count - 1
@@ -561,7 +561,7 @@ Public Class FRM_AI_CHAT
 
     End Sub
 
-    Private Function recalculateAIinput(ByRef list As List(Of SoilParametersGeneration.Soil_GPT_Out), ByRef soils As List(Of SoilLayer2)) As Boolean
+    Private Function recalculateAIinput(ByRef list As List(Of SoilParametersGeneration.Soil_GPT_Out), ByRef soils As List(Of EarthPressure.SoilLayer2)) As Boolean
         Dim tempList As New List(Of SoilParametersGeneration.Soil_GPT_Out)
 
         If soils.Count - 1 > list.Count Then

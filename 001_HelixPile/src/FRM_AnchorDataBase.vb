@@ -237,7 +237,7 @@ Public Class FRM_AnchorDataBase
         PassToTB(TB)
     End Sub
 
-    Private Sub PassToTB(ByRef TB As Tieback)
+    Private Sub PassToTB(ByRef TB As MOD_Tiebacks.Tieback)
 
         Dim I3 As Integer
         I3 = 0

@@ -337,7 +337,7 @@ Partial Public Class FRM_DCP
         FileClose(FF)
         DialogImport.ShowDialog()
     End Sub
-    Private Sub ExamineDSforDCP(ByRef a As DesignSection(), ByRef b As Integer())
+    Private Sub ExamineDSforDCP(ByRef a As SummaryTableBuilder.DesignSection(), ByRef b As Integer())
         Dim i As Integer
         Dim [iS] As Integer
         [iS] = a.GetUpperBound(0)
@@ -345,7 +345,7 @@ Partial Public Class FRM_DCP
             Call ExamineDSforDCP(a(i), b)
         Next
     End Sub
-    Private Sub ExamineDSforDCP(ByRef a As DesignSection, ByRef b As Integer())
+    Private Sub ExamineDSforDCP(ByRef a As SummaryTableBuilder.DesignSection, ByRef b As Integer())
         Dim i As Integer
         Dim [iS] As Integer
         If a.DCP_Index >= 0 Then

@@ -33,7 +33,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         Me.Hide()
 
     End Sub
-    Private Sub GetFormValues(ByRef S As DesignSection, ByRef gen As PileAnalysisSettings)
+    Private Sub GetFormValues(ByRef S As SummaryTableBuilder.DesignSection, ByRef gen As PileAnalysisSettings)
         Dim HI As Integer = S.Stages.Count - 1
 
         ' Limiting Effective Stress
@@ -110,7 +110,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         End If
     End Sub
 
-    Private Sub GetTiebackParam(ByRef g As Tieback)
+    Private Sub GetTiebackParam(ByRef g As Calculations.Tieback)
         g.IsPressured = IsPressuredCheck.Checked
         g.Pressure = PressureBox.Text
         g.AllSTR = AllStrBox.Text

@@ -36,7 +36,7 @@ Public Class FRM_HelicalTableResults
         Call UpdateCBXpileCaps(ModelInfo.DesignSections(Me.DesignSectionComboBox.SelectedIndex))
 
     End Sub
-    Private Sub UpdateCBXpileCaps(ByRef section As DesignSection)
+    Private Sub UpdateCBXpileCaps(ByRef section As SummaryTableBuilder.DesignSection)
         Me.PileCapComboBox.Items.Clear()
         Me.PileComboBox.Items.Clear()
 
@@ -83,7 +83,7 @@ Public Class FRM_HelicalTableResults
 
     End Sub
 
-    Private Sub Update_DGV_StressPoints(ByRef section As DesignSection, ByRef grid As System.Windows.Forms.DataGridView, ByRef stage As Integer, ByRef pileCap As Integer, ByRef pile As Integer)
+    Private Sub Update_DGV_StressPoints(ByRef section As SummaryTableBuilder.DesignSection, ByRef grid As System.Windows.Forms.DataGridView, ByRef stage As Integer, ByRef pileCap As Integer, ByRef pile As Integer)
 
         grid.Rows.Clear()
         grid.Columns.Clear()

@@ -18,7 +18,7 @@ Partial Public Class FRM_Main
         Invalidate()
     End Sub
 
-    Private Function ApplyToAllStages(ByRef mydesignsection As DesignSection) As Boolean
+    Private Function ApplyToAllStages(ByRef mydesignsection As SummaryTableBuilder.DesignSection) As Boolean
         If (mydesignsection.Stages.Count - 1) Then
             If (MsgBox("Apply to all stages?", MsgBoxStyle.YesNo, UnitConversions.AppTitle & " - Stages") = MsgBoxResult.Yes) Then
                 Return True

@@ -4,7 +4,7 @@ Partial Public Class FRM_Main
 
 
 
-    Private Sub CreateNewProject(ByRef googl() As DesignSection, ByVal Toupgrade As Boolean, ByVal StartNewDesignSection As Boolean, ByRef t2 As ProjectModel)
+    Private Sub CreateNewProject(ByRef googl() As SummaryTableBuilder.DesignSection, ByVal Toupgrade As Boolean, ByVal StartNewDesignSection As Boolean, ByRef t2 As ProjectModel)
         Dim i As Integer
 
         CountryLookup.Project3D.PileFinConfigs = New List(Of PileFinModule.PileFinConfiguration)

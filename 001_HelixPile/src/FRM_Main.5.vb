@@ -21,7 +21,7 @@ Partial Public Class FRM_Main
         End If
     End Sub
 
-    Private Sub Update_DesignSectionList(ByRef ListBox As ListBox, ByRef DesignSections() As DesignSection)
+    Private Sub Update_DesignSectionList(ByRef ListBox As ListBox, ByRef DesignSections() As SummaryTableBuilder.DesignSection)
 
         ListBox.Items.Clear()
 
@@ -39,7 +39,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub Update_DesignSectionElegant(ByRef ListView As System.Windows.Forms.ListView, ByRef DesignSections() As DesignSection)
+    Private Sub Update_DesignSectionElegant(ByRef ListView As System.Windows.Forms.ListView, ByRef DesignSections() As SummaryTableBuilder.DesignSection)
 
         ListView.Items.Clear()
 
@@ -120,7 +120,7 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
-    Private Sub Update_BoringListElegant(ByRef ComboBox As ComboBox, ByRef Borings As List(Of Boring))
+    Private Sub Update_BoringListElegant(ByRef ComboBox As ComboBox, ByRef Borings As List(Of BoringHelpers.Boring))
 
         ComboBox.Items.Clear()
 
@@ -138,7 +138,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub Update_SPTListElegant(ByRef ComboBox As ComboBox, ByRef SPTprofiles As List(Of BoringRecord))
+    Private Sub Update_SPTListElegant(ByRef ComboBox As ComboBox, ByRef SPTprofiles As List(Of SptAnalysis.BoringRecord))
 
         ComboBox.Items.Clear()
 
@@ -187,7 +187,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub Update_DCPListElegant(ByRef ComboBox As ComboBox, ByRef DCPprofiles As List(Of BoreholeData))
+    Private Sub Update_DCPListElegant(ByRef ComboBox As ComboBox, ByRef DCPprofiles As List(Of SoilPileModels.BoreholeData))
 
         ComboBox.Items.Clear()
 
@@ -237,7 +237,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub Update_TorqueProfileListElegant(ByRef ComboBox As ComboBox, ByRef TorqueProfiles() As TorqueFactorProfile)
+    Private Sub Update_TorqueProfileListElegant(ByRef ComboBox As ComboBox, ByRef TorqueProfiles() As CodeTables.TorqueFactorProfile)
 
         ComboBox.Items.Clear()
 

@@ -54,7 +54,7 @@ Partial Public Class FRM_SoilCodeSummary
       Me.Hide()
    End Sub
 
-   Private Sub GetValuesForm(ByRef sections() As DesignSection)
+   Private Sub GetValuesForm(ByRef sections() As SummaryTableBuilder.DesignSection)
       Dim sectionIndex, stage, stageCount, i As Integer
       Try
          For i = 0 To CaseGrid.Rows.Count - 1
@@ -287,7 +287,7 @@ Partial Public Class FRM_SoilCodeSummary
 
       End Try
    End Sub
-   Private Sub Update_DGR_UserDS(ByRef grid As DataGridView, ByRef sections() As DesignSection, ByRef codes() As SoilCodeSet, ByRef rebuildRows As Boolean)
+   Private Sub Update_DGR_UserDS(ByRef grid As DataGridView, ByRef sections() As SummaryTableBuilder.DesignSection, ByRef codes() As SoilCodeSet, ByRef rebuildRows As Boolean)
       Dim lastSection, i As Integer
       If rebuildRows = True Then
          Try
@@ -374,7 +374,7 @@ Partial Public Class FRM_SoilCodeSummary
       End Try
    End Sub
 
-   Private Sub UpdateUserCodeUsageFromDS(ByRef usage() As Boolean, ByRef sections() As DesignSection, ByRef codes As List(Of SoilCodeSet))
+   Private Sub UpdateUserCodeUsageFromDS(ByRef usage() As Boolean, ByRef sections() As SummaryTableBuilder.DesignSection, ByRef codes As List(Of SoilCodeSet))
       Try
          Dim sectionIndex As Integer
          Dim entry As SoilCodeEntry

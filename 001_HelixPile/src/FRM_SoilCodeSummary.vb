@@ -88,7 +88,7 @@ Partial Public Class FRM_SoilCodeSummary
     End Sub
 #End Region
 #Region "UI"
-    Private Sub UpdateDSgrid(ByRef DS_() As DesignSection)
+    Private Sub UpdateDSgrid(ByRef DS_() As SummaryTableBuilder.DesignSection)
 
         Dim a(,) As String
         Dim d As Integer

@@ -286,14 +286,14 @@ Public Class FRM_TorqueProfiles
         UpdateSPT(ProfilesBU(B1))
     End Sub
 
-    Private Sub ExamineDSforLST(ByRef DS() As DesignSection, ByRef a() As Integer)
+    Private Sub ExamineDSforLST(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef a() As Integer)
         Dim i As Integer
         For i = 0 To DS.GetUpperBound(0)
             ExamineDSforLST(DS(i), a)
         Next
     End Sub
 
-    Private Sub ExamineDSforLST(ByRef DS As DesignSection, ByRef a() As Integer)
+    Private Sub ExamineDSforLST(ByRef DS As SummaryTableBuilder.DesignSection, ByRef a() As Integer)
         Dim [iS] As Integer
         For [iS] = 0 To DS.Stages().Count - 1
             ExamineDSforLST(DS.Stages([iS]), a)
@@ -316,14 +316,14 @@ Public Class FRM_TorqueProfiles
         DS.LoadTestIndex = -1
     End Sub
 
-    Private Sub ExamineDSforTPROFILE(ByRef DS() As DesignSection, ByRef a() As Integer)
+    Private Sub ExamineDSforTPROFILE(ByRef DS() As SummaryTableBuilder.DesignSection, ByRef a() As Integer)
         Dim i As Integer
         For i = 0 To DS.GetUpperBound(0)
             ExamineDSforTPROFILE(DS(i), a)
         Next
     End Sub
 
-    Private Sub ExamineDSforTPROFILE(ByRef DS As DesignSection, ByRef a() As Integer)
+    Private Sub ExamineDSforTPROFILE(ByRef DS As SummaryTableBuilder.DesignSection, ByRef a() As Integer)
         Dim i As Integer
         If DS.TorqueFactorProfile < 0 Then Exit Sub
         If a Is Nothing Then

@@ -1,6 +1,6 @@
 Public Class FRM_UpliftConeMethods
 
-    Friend Sub New(ByRef DS As DesignSection, ByRef StageNum As Integer, ByRef index As Integer)
+    Friend Sub New(ByRef DS As SummaryTableBuilder.DesignSection, ByRef StageNum As Integer, ByRef index As Integer)
 
         ' This call is required by the designer.
         InitializeComponent()
@@ -23,7 +23,7 @@ Public Class FRM_UpliftConeMethods
         End If
     End Sub
 
-    Private Sub GetFRMDS(ByRef DS As DesignSection, ByRef StageIndex As Integer)
+    Private Sub GetFRMDS(ByRef DS As SummaryTableBuilder.DesignSection, ByRef StageIndex As Integer)
         If ApplyToAllCheckBox.Checked Then
             For i = 0 To DS.GetNumberOfStages()
                 GetFRM(DS.Stages(i).UpliftCone)

@@ -83,7 +83,7 @@ Partial Public Class FRM_WaveOptions
 
     End Sub
 
-    Private Sub UpdateFRM(ByRef a As WaveAnalysisSettings)
+    Private Sub UpdateFRM(ByRef a As WaveAnalysisModule.WaveAnalysisSettings)
 
         'update the design method
         DesignMethodCombo.SelectedIndex = a.DesignMethod
@@ -156,7 +156,7 @@ Partial Public Class FRM_WaveOptions
 
     End Sub
 
-    Private Sub GetFRM(ByRef a As WaveAnalysisSettings)
+    Private Sub GetFRM(ByRef a As WaveAnalysisModule.WaveAnalysisSettings)
 
         'get the calculation method 
         a.DesignMethod = DesignMethodCombo.SelectedIndex

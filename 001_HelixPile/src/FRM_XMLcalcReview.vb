@@ -39,7 +39,7 @@ Public Class FRM_XMLcalcReview
         Me.Hide()
     End Sub
 
-    Private Sub UpdateXMLcalcs(ByRef DS As DesignSection)
+    Private Sub UpdateXMLcalcs(ByRef DS As SummaryTableBuilder.DesignSection)
 
         Try
 

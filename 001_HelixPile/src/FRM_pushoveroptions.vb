@@ -15,7 +15,7 @@ Public Class FRM_pushoveroptions
     End Sub
 
 
-    Private Sub GetDS_PY(ByRef dp As DesignSection, ByRef ist As Integer)
+    Private Sub GetDS_PY(ByRef dp As SummaryTableBuilder.DesignSection, ByRef ist As Integer)
         For ii = ist To ist
             GetDXgrid(dp.Stages(ii).d.cc, Me.ValuesGrid)
         Next

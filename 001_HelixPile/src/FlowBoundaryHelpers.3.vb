@@ -11,7 +11,7 @@ Partial Module FlowBoundaryHelpers
     ''' <param name="Box">Item Destination Object</param>
     ''' <param name="Stage">Design Section</param>
     ''' <param name="output">List receiving the read water linings</param>
-    Public Sub WaterFromXML(ByRef Node As XmlNode, ByRef Box As FlowSettings, ByRef Stage As DesignSection, ByRef output As List(Of AnalysisOptions))
+    Public Sub WaterFromXML(ByRef Node As XmlNode, ByRef Box As FlowSettings, ByRef Stage As SummaryTableBuilder.DesignSection, ByRef output As List(Of AnalysisOptions))
 
         For Each xNode As XmlNode In Node.ChildNodes
             Select Case xNode.LocalName
@@ -96,7 +96,7 @@ Partial Module FlowBoundaryHelpers
     ''' <param name="WaterIndex">Returns the index of the water barrier</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function Water_EL(ByRef StageIndex As Integer, ByRef XStation As Double, ByRef mType As DesignSection, ByRef WaterIndex As Integer) As Double
+    Public Function Water_EL(ByRef StageIndex As Integer, ByRef XStation As Double, ByRef mType As SummaryTableBuilder.DesignSection, ByRef WaterIndex As Integer) As Double
 
         WaterIndex = BinaryResources.GetInt(1)
 
@@ -121,7 +121,7 @@ Partial Module FlowBoundaryHelpers
     ''' <param name="ZG">Global Z</param>
     ''' <returns></returns>
     Public Function Water_U(ByVal StageIndex As Integer, Lining As AnalysisOptions, XG As Double, ZG As Double, ByRef Index_Z_Water_Box As Integer,
-                            ByRef var As ProjectInfo2, ByRef mType As DesignSection) As Double
+                            ByRef var As ProjectInfoHelper.ProjectInfo2, ByRef mType As SummaryTableBuilder.DesignSection) As Double
 
         Try
 
@@ -180,7 +180,7 @@ Partial Module FlowBoundaryHelpers
     Public Function Water_LineF(ByVal StageIndex As Integer, ByRef Lining As AnalysisOptions, ByRef Wall As RetainingWall,
                                 ByRef Stage As StageSettings, P_Start As Double, YStart As Double,
                                 XEnd As Double, YEnd As Double, Nsubdiv As Double,
-                                ByRef UnitSystem As Integer, ByRef var As ProjectInfo2, ByRef mType As DesignSection,
+                                ByRef UnitSystem As Integer, ByRef var As ProjectInfoHelper.ProjectInfo2, ByRef mType As SummaryTableBuilder.DesignSection,
                                 ByRef Solver As WallSolver, ByRef Chk As ProjectModel, ByRef RefStage As StageSettings) As Double
 
         Dim Length As Double = Math.Sqrt((P_Start - XEnd) ^ BinaryResources.GetDouble(11) + (YStart - YEnd) ^ BinaryResources.GetDouble(11))
@@ -283,7 +283,7 @@ Partial Module FlowBoundaryHelpers
     Public Function Water_LineF(ByVal StageIndex As Integer, ByRef Lining As AnalysisOptions, ByRef Stage As StageSettings,
                                 P_Start As Double, YStart As Double,
                                 XEnd As Double, YEnd As Double, Nsubdiv As Double,
-                                ByRef UnitSystem As Integer, ByRef var As ProjectInfo2, ByRef mType As DesignSection) As Double
+                                ByRef UnitSystem As Integer, ByRef var As ProjectInfoHelper.ProjectInfo2, ByRef mType As SummaryTableBuilder.DesignSection) As Double
 
         Dim Length As Double = Math.Sqrt((P_Start - XEnd) ^ BinaryResources.GetDouble(11) + (YStart - YEnd) ^ BinaryResources.GetDouble(11))
 
@@ -381,7 +381,7 @@ Partial Module FlowBoundaryHelpers
     ''' <param name="Nsubdiv">Subdivision Length</param>
     ''' <returns></returns>
     Public Function Water_LineF(ByVal StageIndex As Integer, XStation As Double, YStart As Double, YEnd As Double, Nsubdiv As Double,
-                                ByRef mType As DesignSection, ByRef var As ProjectInfo2) As Double
+                                ByRef mType As SummaryTableBuilder.DesignSection, ByRef var As ProjectInfoHelper.ProjectInfo2) As Double
 
         Return Water_LineF(StageIndex, mType.Stages(StageIndex).WaterData, mType.Stages(StageIndex), XStation, YStart, XStation, YEnd, Nsubdiv,
                            mType.ProjectInfo.UnitSystem, mType.ProjectInfo, mType)
@@ -398,7 +398,7 @@ Partial Module FlowBoundaryHelpers
     ''' <param name="Nsubdiv">Subdivision Length</param>
     ''' <returns></returns>
     Public Function Water_LineF(ByVal StageIndex As Integer, XStation As Double, YStart As Double, YEnd As Double, Nsubdiv As Double,
-                                ByRef mType As DesignSection, ByRef var As ProjectInfo2, ByRef Chk As ProjectModel) As Double
+                                ByRef mType As SummaryTableBuilder.DesignSection, ByRef var As ProjectInfoHelper.ProjectInfo2, ByRef Chk As ProjectModel) As Double
 
         Dim WallIndex As Integer = mType.GetWallIndexAtX(XStation)
 
@@ -425,7 +425,7 @@ Partial Module FlowBoundaryHelpers
     ''' <returns></returns>
     Public Function Water_UatXYZ(ByVal StageIndex As Integer, ByRef Lining As AnalysisOptions, ByRef Stage As StageSettings, ByRef RefStage As StageSettings,
                                  XG As Double, ZG As Double, Reserved As Double,
-                                 ByRef Index_Z_Water_Box As Integer, ByRef var As ProjectInfo2, ByRef mType As DesignSection) As Double
+                                 ByRef Index_Z_Water_Box As Integer, ByRef var As ProjectInfoHelper.ProjectInfo2, ByRef mType As SummaryTableBuilder.DesignSection) As Double
 
         Try
 
@@ -475,8 +475,8 @@ Partial Module FlowBoundaryHelpers
     ''' <param name="XG">Global X</param>
     ''' <param name="ZG">Global Z</param>
     ''' <returns></returns>
-    Public Function Water_UatXYZ(ByVal StageIndex As Integer, ByRef mType As DesignSection, ByVal XG As Double, ZG As Double,
-                                 Reserved As Double, ByRef var As ProjectInfo2) As Double
+    Public Function Water_UatXYZ(ByVal StageIndex As Integer, ByRef mType As SummaryTableBuilder.DesignSection, ByVal XG As Double, ZG As Double,
+                                 Reserved As Double, ByRef var As ProjectInfoHelper.ProjectInfo2) As Double
 
         Try
 
@@ -538,7 +538,7 @@ Partial Module FlowBoundaryHelpers
     ''' <remarks></remarks>
     Public Function Water_UatXYZ(ByVal StageIndex As Integer, ByRef Lining As AnalysisOptions, ByRef Wall As RetainingWall,
                                  ByRef Stage As StageSettings, ByRef RefStage As StageSettings, P_Start As Double, YStart As Double, Reserved As Double,
-                                 ByRef iParam As Integer, ByRef var As ProjectInfo2, ByRef mType As DesignSection, ByRef Solver As WallSolver,
+                                 ByRef iParam As Integer, ByRef var As ProjectInfoHelper.ProjectInfo2, ByRef mType As SummaryTableBuilder.DesignSection, ByRef Solver As WallSolver,
                                  ByRef Chk As ProjectModel) As Double
 
 
@@ -667,7 +667,7 @@ Partial Module FlowBoundaryHelpers
     ''' <remarks></remarks>
     Public Function Water_UatXYZ(ByVal StageIndex As Integer, ByRef Lining As AnalysisOptions, ByRef Wall As RetainingWall,
                                  ByRef Stage As StageSettings, ByRef RefStage As StageSettings, P_Start As Double, YStart As Double, Reserved As Double,
-                                 ByRef iParam As Integer, ByRef var As ProjectInfo2, ByRef mType As DesignSection, ByRef Solver As WallSolver,
+                                 ByRef iParam As Integer, ByRef var As ProjectInfoHelper.ProjectInfo2, ByRef mType As SummaryTableBuilder.DesignSection, ByRef Solver As WallSolver,
                                  ByRef Chk As WallData) As Double
 
 

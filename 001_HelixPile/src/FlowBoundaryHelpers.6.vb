@@ -5,7 +5,7 @@ Imports GeometryLibNet.Geometry.GeneralFunctions
 Partial Module FlowBoundaryHelpers
 
 
-    Public Sub Water_Hydrostatic(i As Integer, ByRef ground As WallSolver, ByRef Geometry As StageSettings, ByRef options As AnalysisOptions, ByRef stages As DesignSection, ByRef writer As LogFile)
+    Public Sub Water_Hydrostatic(i As Integer, ByRef ground As WallSolver, ByRef Geometry As StageSettings, ByRef options As AnalysisOptions, ByRef stages As SummaryTableBuilder.DesignSection, ByRef writer As LogFile)
 
         '#################################################################################################################
         ' Description: If the water condition is Hydrostatic then the water heads and pore pressures at the ground

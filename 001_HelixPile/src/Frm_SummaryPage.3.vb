@@ -91,7 +91,7 @@ Partial Public Class FRM_SummaryPage
     End Sub
 
 
-    Private Sub UpdateCBXforFootingsAndPiles(ByRef section As DesignSection)
+    Private Sub UpdateCBXforFootingsAndPiles(ByRef section As SummaryTableBuilder.DesignSection)
         Try
             Me.WallSelector.Items.Clear()
             If section.DeepFNDanalysisMode = 0 Then

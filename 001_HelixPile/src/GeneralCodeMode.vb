@@ -36,7 +36,7 @@ Partial Module SoilCodeDefaults
         ''' Checks whether the code settings of the section are consistent with this code mode.
         ''' If they are not, the messages are appended to ErrorText and the function returns True.
         ''' </summary>
-        Public Function ExamineDSconsistentWithCodeMode(ByRef ds As DesignSection, ByRef ErrorText As String) As Boolean
+        Public Function ExamineDSconsistentWithCodeMode(ByRef ds As SummaryTableBuilder.DesignSection, ByRef ErrorText As String) As Boolean
 
             Dim InternalError As Boolean = False
             Dim s As Object = Nothing
@@ -180,7 +180,7 @@ Partial Module SoilCodeDefaults
         ''' <summary>
         ''' This is a project-level setting. It should be called only once (when creating a new project)
         ''' </summary>
-        Public Sub SetOtherCodeSettings(ByRef codeMode As GeneralCodeMode, ByRef ProjSettings As DesignSection)
+        Public Sub SetOtherCodeSettings(ByRef codeMode As GeneralCodeMode, ByRef ProjSettings As SummaryTableBuilder.DesignSection)
 
 
             codeMode.SetSurchargeMethod(ProjSettings)
@@ -189,7 +189,7 @@ Partial Module SoilCodeDefaults
             codeMode.PassUndrainedState(ProjSettings)
         End Sub
 
-        Public Sub SetSurchargeMethod(ByRef ProjSettings As DesignSection)
+        Public Sub SetSurchargeMethod(ByRef ProjSettings As SummaryTableBuilder.DesignSection)
 
             If HasSurchargeMethod Then ProjSettings.FootingCount = ModeIndexAg
 

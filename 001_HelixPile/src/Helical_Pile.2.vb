@@ -55,7 +55,7 @@ Partial Module MOD_Helical
         ''' give rows 0..6, with data in rows 2..6. Helical piles use 14 columns, others 16. Header
         ''' and data blocks must keep the same column order.
         ''' </summary>
-        Public Sub GenerateStressPointTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInformation)
+        Public Sub GenerateStressPointTable(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInformation)
             S = Nothing
             Dim j As Integer
             Dim nSP As Integer
@@ -191,7 +191,7 @@ Partial Module MOD_Helical
         ''' and kReese, clay gives e50, weak rock gives Krm, RQD and Qu. The other groups are
         ''' written as a blank.
         ''' </summary>
-        Public Sub GenerateStressPointTableLateral(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInformation)
+        Public Sub GenerateStressPointTableLateral(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInformation)
             S = Nothing
             Dim j As Integer
             Dim nSP As Integer
@@ -294,7 +294,7 @@ Partial Module MOD_Helical
         ''' <summary>
         ''' Eleven columns. Each data row reads PYpileRES at the same index as the stress point.
         ''' </summary>
-        Public Sub GenerateLateralAnalysisPointResultsTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInformation, ByRef MyN As Integer)
+        Public Sub GenerateLateralAnalysisPointResultsTable(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInformation, ByRef MyN As Integer)
             S = Nothing
             Dim j As Integer
             Dim nSP As Integer
@@ -354,7 +354,7 @@ Partial Module MOD_Helical
                 Next
             End If
         End Sub
-        Public Function ReturnPYmultiliers(ByRef pst As StressPoint, ByRef iP As Integer, ByRef MyN As Integer, ByRef DS As DesignSection) As LateralPYmult
+        Public Function ReturnPYmultiliers(ByRef pst As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection) As LateralPYmult
             ' Any error jumps to Whoa with no message. The unit multipliers set below are then
             ' what the caller gets, so a failed depth lookup behaves as no reduction.
             On Error GoTo Whoa
@@ -389,7 +389,7 @@ Whoa:
         ''' Returns Nothing unless IsHelical(). Section type 3 returns a steel section, any other
         ''' type a concrete one.
         ''' </summary>
-        Public Function GetPropertiesForSP(ByRef SP As StressPoint, ByRef isp As Integer)
+        Public Function GetPropertiesForSP(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef isp As Integer)
             Dim L As Double
             Dim i, ils As Integer
 
@@ -514,7 +514,7 @@ Whoa:
         ''' point with Pcap &lt;= 0 gets 100. The return value is the largest ratio, and PcapCRIT is
         ''' the Pcap of the first point reaching it. PYpileRES must not be Nothing.
         ''' </summary>
-        Public Function PerformSTRcheckMOBILIZED(ByRef STRP As StressPoint, ByRef PcapCRIT As Double) As Double
+        Public Function PerformSTRcheckMOBILIZED(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PcapCRIT As Double) As Double
             Dim j As Integer
             PcapCRIT = 0
             Dim PStrCheck As Double

@@ -771,7 +771,7 @@ Module MOD_Concrete
         ' IsMesh is not stored, so it is rebuilt from the W prefix of wire names.
         If R.Name.StartsWith("W") Then R.IsMesh = True
     End Sub
-    Public Sub ModifyUnits_Rebar(ByRef R() As Rebar, ByRef U As UnitConversion, ByRef DoRound As Boolean)
+    Public Sub ModifyUnits_Rebar(ByRef R() As Rebar, ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
         Dim i As Integer
         If R IsNot Nothing Then
             For i = 0 To R.GetUpperBound(0)
@@ -782,7 +782,7 @@ Module MOD_Concrete
     ''' <summary>
     ''' Scales area and diameter with the convertor. Rounding keeps rA + 2 and rD + 1 decimals.
     ''' </summary>
-    Public Sub ModifyUnits_Rebar(ByRef R As Rebar, ByRef U As UnitConversion, ByRef DoRound As Boolean)
+    Public Sub ModifyUnits_Rebar(ByRef R As Rebar, ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
         R.Ast *= U.A
         R.D *= U.D
         If DoRound Then
@@ -999,7 +999,7 @@ Module MOD_Concrete
     ''' M the top. Any failure returns 0.
     ''' </summary>
     Public Function Ieff_ConcRect(ByRef S As ConcreteSection, ByVal Esteel As Double, ByVal M As Double,
-                                  ByRef MyU As Integer, ByRef Utemp As UnitConversion) As Double
+                                  ByRef MyU As Integer, ByRef Utemp As ModMain.UnitConversion) As Double
         Dim Mcr As Double, Ig As Double, Icr As Double, Yc As Double, Ie As Double
         Dim SC As New ConcreteSection(0)
         ' S is converted in place here and written back from SC at the end. Both Try blocks catch,

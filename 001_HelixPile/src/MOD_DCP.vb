@@ -198,7 +198,7 @@ Module MOD_DCP
         ''' Depths are always rounded to 3 decimals, while the two elevations use the unit set's own
         ''' rounding U.rL.
         ''' </summary>
-        Public Sub ConvertUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ConvertUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
             TopEL *= U.L
             WaterEL *= U.L
             If DP IsNot Nothing Then
@@ -260,12 +260,12 @@ Module MOD_DCP
             Return Array_FindMin(N10)
         End Function
         Public Function GetLowBearingPressure(ByRef MyN As Integer,
-                                               ByRef DS1 As DesignSection,
-                                               ByRef ST As Stage,
-                                               ByRef MyB As Boring,
+                                               ByRef DS1 As MOD_DesignSection.DesignSection,
+                                               ByRef ST As MOD_StageClass.Stage,
+                                               ByRef MyB As BoringHelpers.Boring,
                                                ByRef MySoils As List(Of Soil),
                                                ByRef tempUserCode As General_SoilCode,
-                                               ByRef SPA As SPT_Bearing_Analysis,
+                                               ByRef SPA As MOD_SPT.SPT_Bearing_Analysis,
                                                ByRef EL As Double, ByRef X As Double,
                                                ByVal Steps As Double, ByVal Dplus As Double,
                                                ByRef UseCustomLineMode As Boolean,
@@ -361,12 +361,12 @@ Module MOD_DCP
         End Function
 
         Public Function GetAverageBearingPressure(ByRef MyN As Integer,
-                                               ByRef DS1 As DesignSection,
-                                               ByRef ST As Stage,
-                                               ByRef MyB As Boring,
+                                               ByRef DS1 As MOD_DesignSection.DesignSection,
+                                               ByRef ST As MOD_StageClass.Stage,
+                                               ByRef MyB As BoringHelpers.Boring,
                                                ByRef MySoils As List(Of Soil),
                                                ByRef tempUserCode As General_SoilCode,
-                                               ByRef SPA As SPT_Bearing_Analysis,
+                                               ByRef SPA As MOD_SPT.SPT_Bearing_Analysis,
                                                ByRef EL As Double, ByRef X As Double,
                                                ByVal Steps As Double, ByVal Dplus As Double,
                                                ByRef UseCustomLineMode As Boolean,
@@ -460,7 +460,7 @@ Module MOD_DCP
                          ByRef Xo As Integer, ByRef Yo As Integer,
                          ByRef MyFontTitle As Font, ByRef MyFont As Font,
                          ByRef MyWidth As Integer, ByRef MyGS As GraphSetting,
-                         ByRef DS As DesignSection, ByRef AddYtittle As Integer)
+                         ByRef DS As MOD_DesignSection.DesignSection, ByRef AddYtittle As Integer)
             ' Any drawing error jumps to L0, and the rest of the graph is skipped without notice.
             On Error GoTo L0
             Dim MYGRAPH As GraphSetting
@@ -908,7 +908,7 @@ L0:
         End Function
 
 
-        Public Function GetAverageN10from_EL1_To_EL2(ByRef MyB As Boring, ByRef EL1 As Double, ByRef EL2 As Double) As Double
+        Public Function GetAverageN10from_EL1_To_EL2(ByRef MyB As BoringHelpers.Boring, ByRef EL1 As Double, ByRef EL2 As Double) As Double
             Dim ELSur As Double = MyB.MyLayers(1).EL
             Dim DZ As Double
             Dim N101 As Double = -1

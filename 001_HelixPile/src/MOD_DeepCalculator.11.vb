@@ -153,7 +153,7 @@ Partial Module MOD_DeepCalculator
         ''' with nonzero total thrust, possibly an empty list.
         ''' </summary>
         Public Shared Function GenerateSoilSlabSpringAtRestPointLoadFooting(ByRef MyN As Integer,
-                                                                            ByRef F As Footing) As List(Of SlabPointLoad)
+                                                                            ByRef F As MOD_Footings.Footing) As List(Of SlabPointLoad)
             If F.IsActive(MyN) = False Then Return Nothing
             Dim out As New List(Of SlabPointLoad)
             ' All side-wall moments are taken about this one elevation.
@@ -196,7 +196,7 @@ Partial Module MOD_DeepCalculator
                                           0, 0, w.RES.x, w.RES.y, False, 0)
         End Function
 
-        Public Shared Sub CalculateMobilizedSoilStressesFromSlabSpringsForFooting(ByRef F As Footing, ByRef DS As DesignSection)
+        Public Shared Sub CalculateMobilizedSoilStressesFromSlabSpringsForFooting(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
             If F.UseSideWalls = False Then Exit Sub
             ' Stages are indexed 0 through GetNumberOfStages inclusive.
             For s As Integer = 0 To DS.GetNumberOfStages()
@@ -204,7 +204,7 @@ Partial Module MOD_DeepCalculator
                 CalculateMobilizedSoilStressesFromSlabSpringsForFootingBase(F, s)
             Next
         End Sub
-        Public Shared Sub CalculateMobilizedSoilStressesFromSlabSpringsForFootingBase(ByRef F As Footing, ByRef MyN As Integer)
+        Public Shared Sub CalculateMobilizedSoilStressesFromSlabSpringsForFootingBase(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer)
             For Each s In F.RunTimeSidewallSprings
                 ' Any exception raised for one spring is discarded and the loop continues with the
                 ' next spring.
@@ -243,7 +243,7 @@ Partial Module MOD_DeepCalculator
                 Resist_Kp(MyN, w, -1, 0, w.Nd())
             End If
         End Sub
-        Public Shared Function GetTotalSideWallLoad(ByRef F As Footing, ByRef MyN As Integer) As NODE
+        Public Shared Function GetTotalSideWallLoad(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer) As NodeTools.NODE
             Dim tot As New NODE()
             If F.IsActive(MyN) = False Then Return tot
             If F.UseSideWalls = False Then Return tot
@@ -261,7 +261,7 @@ Partial Module MOD_DeepCalculator
         ''' Gives -1 or +1 per axis, opposite in sign to the load component; a zero component gives
         ''' -1. A load along +X gives X = -1, Y = -1.
         ''' </summary>
-        Public Shared Function GetFootingDrivingDirectionsXY(ByRef F As Footing, ByRef MyN As Integer) As NODE
+        Public Shared Function GetFootingDrivingDirectionsXY(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer) As NodeTools.NODE
             Dim DirXY As New NODE
             Dim RotXY As Double = GetFootingLoadingDirection(F, MyN)
             DirXY.X = Math.Cos(RotXY)
@@ -270,7 +270,7 @@ Partial Module MOD_DeepCalculator
             If DirXY.Y = 0 Then DirXY.Y = -1.0 Else If DirXY.Y > 0 Then DirXY.Y = -1.0 Else DirXY.Y = 1.0
             Return DirXY
         End Function
-        Public Shared Function GetFootingLoadingDirection(ByRef F As Footing, ByRef MyN As Integer) As Double
+        Public Shared Function GetFootingLoadingDirection(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer) As Double
             Dim xx As Double = F.GetLoadX(MyN, True)
             Dim yy As Double = F.GetLoadY(MyN, True)
             ' A zero load returns 0, so FindAnglefromX never sees a zero vector.
@@ -280,8 +280,8 @@ Partial Module MOD_DeepCalculator
             Return FindAnglefromX(xx, yy, xo, yo)
         End Function
 
-        Public Shared Sub SetUpSideWallSlabSprings(ByRef DS As DesignSection,
-                                         ByRef F As Footing,
+        Public Shared Sub SetUpSideWallSlabSprings(ByRef DS As MOD_DesignSection.DesignSection,
+                                         ByRef F As MOD_Footings.Footing,
                                          ByRef P3 As Project3D_Deep,
                                          ByRef MySL As List(Of Soil),
                                          ByRef UserSoilCodeIndex1 As General_SoilCode)
@@ -303,7 +303,7 @@ Partial Module MOD_DeepCalculator
             Next
 
         End Sub
-        Public Shared Sub GenerateActivePassivePressuresForLeftSideWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As DesignSection)
+        Public Shared Sub GenerateActivePassivePressuresForLeftSideWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
 
             Dim xx As Boolean = True
 
@@ -320,7 +320,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub SetSoilSpringActiveAtRestPassive(ByRef MyN As Integer, ByRef aSUR As Double, ByRef ST As Stage, ByRef s As SoilSpring)
+        Public Shared Sub SetSoilSpringActiveAtRestPassive(ByRef MyN As Integer, ByRef aSUR As Double, ByRef ST As MOD_StageClass.Stage, ByRef s As SoilSpring)
             Dim KangleA As Double = Math.PI / 2
             Dim Beta As Double = 0
 
@@ -336,7 +336,7 @@ Partial Module MOD_DeepCalculator
             s.So(MyN) = (1 - Math.Sin(s.Fr(MyN))) * s.Sv(MyN)
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As Footing, ByRef MyN As Integer, ByRef DS As DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As General_SoilCode)
+        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As General_SoilCode)
             If DS.Stages(MyN).EQ_Use = False Then Exit Sub
             ' Soils are cloned once and the same list is passed for every wall result.
             Dim MyTempSoils As New List(Of Soil)
@@ -353,7 +353,7 @@ Partial Module MOD_DeepCalculator
 
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As General_SoilCode, ByRef MySoils As List(Of Soil))
+        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As General_SoilCode, ByRef MySoils As List(Of Soil))
 
             Dim MyBoring = DS.BoringAtX(w.RES.x, MyN, P3.Soils)
             MOD_Seismic.SeismicWallResultCalculator.Calculate_Seismic_Pres(MyN, w, DS.Stages(MyN), MyBoring, tempUserCode, False, Nothing, DS, MySoils, False, Nothing, Nothing, P3)
@@ -364,7 +364,7 @@ Partial Module MOD_DeepCalculator
         ''' Sets standard spring properties once with the code from Return_TempUserCode(0), then
         ''' recomputes pressures for each stage.
         ''' </summary>
-        Public Shared Sub SetPileCapSideWallPressures(ByRef F As Footing, ByRef DS As DesignSection, ByRef P3 As Project3D_Deep)
+        Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
             If F.UseSideWalls = False Then Exit Sub 'no side walls
             Dim tempStages As New List(Of Stage)
             For i As Integer = 0 To DS.GetNumberOfStages()
@@ -395,7 +395,7 @@ Partial Module MOD_DeepCalculator
         ''' active, at-rest and passive stresses that read Sv, then seismic pressures. Soil-code
         ''' factors come last so they scale the stresses just computed.
         ''' </summary>
-        Public Shared Sub SetPileCapSideWallPressures(ByRef F As Footing, ByRef DS As DesignSection, ByRef P3 As Project3D_Deep, ByRef MyN As Integer)
+        Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef MyN As Integer)
             Dim tempUserCode As New General_SoilCode 'setup default temp code
             DS.Return_TempUserCode(MyN, tempUserCode)
             ' Surcharges here use no strength factor and no earthquake; seismic pressures are
@@ -427,14 +427,14 @@ Partial Module MOD_DeepCalculator
         ''' Only the first soil-code entry is used. Passive stresses are divided by F_RES, so F_RES
         ''' = 1.5 turns Sp = 30 into 20. Active and at-rest stresses are multiplied by F_DriveEarth.
         ''' </summary>
-        Public Shared Sub AdjustSideWallPressuresForSoilCode(ByRef MyN As Integer, ByRef F As Footing, ByRef tempUserCode As General_SoilCode)
+        Public Shared Sub AdjustSideWallPressuresForSoilCode(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef tempUserCode As General_SoilCode)
             Dim LF_Kp As Double = tempUserCode.S(0).F_RES
             If LF_Kp <> 1.0 Then AdjustPassiveSoilPressuresDueToSoilCodeFooting(MyN, F, LF_Kp)
             Dim LF_Ka As Double = tempUserCode.S(0).F_DriveEarth
             If LF_Ka <> 1.0 Then AdjustActiveSoilPressuresDueToSoilCodeFooting(MyN, F, LF_Ka)
             If LF_Ka <> 1.0 Then AdjustAtRestSoilPressuresDueToSoilCodeFooting(MyN, F, LF_Ka)
         End Sub
-        Public Shared Sub AdjustPassiveSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As Footing, ByRef FS_RES As Double)
+        Public Shared Sub AdjustPassiveSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef FS_RES As Double)
             If FS_RES = 1.0 Then Exit Sub 'no adjusting necessary
             Dim LF As Double = 1 / FS_RES
             For Each w In F.SideWalls
@@ -455,7 +455,7 @@ Partial Module MOD_DeepCalculator
                 w.SpRJ(myy).Sp(MyN) *= LF
             Next
         End Sub
-        Public Shared Sub AdjustActiveSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As Footing, ByRef FS_DR As Double)
+        Public Shared Sub AdjustActiveSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef FS_DR As Double)
             If FS_DR = 1.0 Then Exit Sub 'no adjusting necessary
             For Each w In F.SideWalls
                 For Each ww In w.RES
@@ -475,7 +475,7 @@ Partial Module MOD_DeepCalculator
                 w.SpRJ(myy).Sa(MyN) *= LF
             Next
         End Sub
-        Public Shared Sub AdjustAtRestSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As Footing, ByRef FS_DR As Double)
+        Public Shared Sub AdjustAtRestSoilPressuresDueToSoilCodeFooting(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef FS_DR As Double)
             If FS_DR = 1.0 Then Exit Sub 'no adjusting necessary
             For Each w In F.SideWalls
                 For Each ww In w.RES

@@ -20,7 +20,7 @@ Partial Module MOD_DeepCalculator
         ''' not used for the point.
         ''' </summary>
         Public Shared Function Calculate_SZ_StripLoads_AtPoint(ByRef MyN As Integer,
-                                    ByRef S As List(Of Surcharge),
+                                    ByRef S As List(Of MOD_Surcharges.Surcharge),
                                     ByRef x As Double,
                                     ByRef y As Double,
                                     ByRef z As Double,
@@ -92,7 +92,7 @@ Partial Module MOD_DeepCalculator
         ''' Splits the strip into NDiv = 50 pieces, turns each piece into a line load at its
         ''' resultant, and adds their vertical stresses.
         ''' </summary>
-        Public Shared Function SZ_StripLoad(ByRef MyS As Surcharge, ByVal MyN As Integer, ByVal P As MODgraphs.Dpoint, ByVal v As Double, ByVal IsSurface As Boolean,
+        Public Shared Function SZ_StripLoad(ByRef MyS As MOD_Surcharges.Surcharge, ByVal MyN As Integer, ByVal P As MODgraphs.Dpoint, ByVal v As Double, ByVal IsSurface As Boolean,
                                             ByRef MyST As MOD_StageClass.Stage, ByRef MyW As MOD_WallResults.WallResults, ByRef P3 As Project3D_Deep) As Double
             Dim P1, P2, q1, q2 As MODgraphs.Dpoint
             Dim xi As Double

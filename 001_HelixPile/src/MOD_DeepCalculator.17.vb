@@ -22,8 +22,8 @@ Partial Module MOD_DeepCalculator
         ' To add strip surcharges to SV.LT.STRIP
         ' ChApp = x in NormalX_ShearZ When thrust Applied on left side
         ' ChApp = x in NormalX_ShearZ When thrust Applied on right side
-        Public Shared Sub StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(ByRef S1 As SurCharge, ByRef MyW As WallResults,
-                                    ByRef ST As Stage, ByRef DS As DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double,
+        Public Shared Sub StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
+                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double,
                                     ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
                                     ByRef tempUserCode As General_SoilCode, ByVal OptIgnoreBelowExc As Boolean, ByRef P3 As Project3D_Deep)
 
@@ -66,7 +66,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         Public Overloads Shared Function SurchargeOnSpringFromKaSV(ByRef S As SoilSpring,
-                                    ByRef MyN As Integer, ByRef SV1 As Double, ByRef ST As Stage) As Double
+                                    ByRef MyN As Integer, ByRef SV1 As Double, ByRef ST As MOD_StageClass.Stage) As Double
 
             Dim OutSv As Double = 0
             ' An inactive spring or zero vertical stress returns 0 without computing Ka.
@@ -94,7 +94,7 @@ Partial Module MOD_DeepCalculator
 
         Public Overloads Shared Function SurchargeOnSpringFromKaKoSV(ByRef S As SoilSpring,
                                                                     ByRef MyN As Integer, ByRef SV1 As Double, ByRef MyW As WallResults,
-                                                                    ByRef ST As Stage) As Double
+                                                                    ByRef ST As MOD_StageClass.Stage) As Double
 
             Dim SVa As Double = SurchargeOnSpringFromKaSV(S, MyN, SV1, ST)
             Dim SVo As Double = SurchargeOnSpringFromKoSV(S, MyN, SV1, MyW)
@@ -107,8 +107,8 @@ Partial Module MOD_DeepCalculator
         ' ============================================================================================================
 
         ' Apply stripSurcharges According to Vertical stress DISTRIBUTION
-        Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStress(ByRef S1() As SurCharge, ByRef MyW As WallResults,
-                                                    ByRef ST As Stage, ByRef DS As DesignSection, ByRef MyN As Integer,
+        Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStress(ByRef S1() As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
+                                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef TempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
                                                     ByRef DR_Side As Integer, ByRef UseStandardFactorB As Boolean,
@@ -121,8 +121,8 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStresses(ByRef S1() As SurCharge, ByRef MyW As WallResults,
-                                                    ByRef ST As Stage, ByRef DS As DesignSection, ByRef MyN As Integer,
+        Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStresses(ByRef S1() As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
+                                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef XlimLglobal As Double, ByRef XlimRglobal As Double,
                                                     ByRef TempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
@@ -151,8 +151,8 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
 
-        Public Overloads Shared Sub StripSurcharge_ApplyToVerticalStress(ByRef S1 As SurCharge, ByRef MyW As WallResults,
-                                                    ByRef ST As Stage, ByRef DS As DesignSection, ByRef MyN As Integer,
+        Public Overloads Shared Sub StripSurcharge_ApplyToVerticalStress(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
+                                                    ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
                                                     ByRef XlimLglobal As Double, ByRef XlimRglobal As Double,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef MyLF As Double)
@@ -210,8 +210,8 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         ' Return SV on point and subm Xlim
-        Public Overloads Shared Function DistributeSurchargeAtXZ(ByRef S1 As SurCharge, ByRef MyN As Integer, ByRef x As Double, ByRef Z As Double,
-                                             ByRef ST As Stage, ByRef DS As DesignSection,
+        Public Overloads Shared Function DistributeSurchargeAtXZ(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyN As Integer, ByRef x As Double, ByRef Z As Double,
+                                             ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection,
                                              ByRef xLimL As Double, ByRef xLimR As Double,
                                              ByRef THETArad As Double, ByRef LF As Double) As Double
             Dim SVtoApply As Double
@@ -274,7 +274,7 @@ Partial Module MOD_DeepCalculator
         ' ===========================================================================================================================
 
         ' DISTRIBUTES surcharge q at X/Z ONTO VERTICAL STRESS
-        Public Shared Function DistributeVerticalSurchageAtXZspecial(ByRef S As SurCharge, ByRef MyN As Integer,
+        Public Shared Function DistributeVerticalSurchageAtXZspecial(ByRef S As MOD_Surcharges.SurCharge, ByRef MyN As Integer,
             ByRef X As Double, ByRef Z As Double, ByRef THETArad As Double,
             ByRef XlimL As Double, ByRef XlimR As Double) As Double
 
@@ -295,9 +295,9 @@ Partial Module MOD_DeepCalculator
         ' ===========================================================================================================================
 
         ' Integrates load on the nodes of Shell.LT.STRIP
-        Public Shared Function IntegrateStripSurchargeDistribution(ByRef S1 As SurCharge, ByRef MyN As Integer,
+        Public Shared Function IntegrateStripSurchargeDistribution(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyN As Integer,
             ByRef x As Double, ByRef z As Double, ByRef xLimL As Double, ByRef xLimR As Double, ByRef THETArad As Double,
-            ByRef ST As Stage, ByRef DS As DesignSection) As Double
+            ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection) As Double
 
             Dim SV As Double
 
@@ -350,7 +350,7 @@ Partial Module MOD_DeepCalculator
 
         End Function
 
-        Public Shared Sub InsertStageSurfacePoints(ByRef X() As Double, ByRef Y() As Double, ByRef ST As Stage,
+        Public Shared Sub InsertStageSurfacePoints(ByRef X() As Double, ByRef Y() As Double, ByRef ST As MOD_StageClass.Stage,
             ByRef x1 As Double, ByRef x2 As Double, ByRef y1 As Double, ByRef y2 As Double)
             ' The incoming arrays are discarded and rebuilt as x1, surface vertices strictly
             ' between, then x2.
@@ -495,7 +495,7 @@ Partial Module MOD_DeepCalculator
 
         ' Calculates EffBaseLength of ActualSurcharge q at P(X,Z)
         ' at the end of the function Z0rat is updated
-        Public Shared Function EffectiveBaseLengthAtElevation(ByRef S As SurCharge, ByRef MyN As Integer,
+        Public Shared Function EffectiveBaseLengthAtElevation(ByRef S As MOD_Surcharges.SurCharge, ByRef MyN As Integer,
             ByRef x As Double, ByRef Z As Double, ByRef THETArad As Double,
             ByRef XlimL As Double, ByRef XlimR As Double, ByVal OptLimitAt2ndProjection As Boolean,
             ByRef Z0rat As Double) As Double
@@ -574,11 +574,11 @@ Partial Module MOD_DeepCalculator
 
         ' FOR BOTH STRIP AND DESIGN SECTION DISTRIBUTION. The Array is transferred to be used in SLOPE.LT.STAB.
 
-        Public Overloads Shared Sub LineLoad_ApplyToWallWithDistributionAngle(ByRef L As LineLoad, ByRef MyW As WallResults,
-            ByRef ST As Stage, ByRef DS As DesignSection, ByRef MyN As Integer,
+        Public Overloads Shared Sub LineLoad_ApplyToWallWithDistributionAngle(ByRef L As LineLoads.LineLoad, ByRef MyW As WallResults,
+            ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
             ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
             ByRef tempUserCode As General_SoilCode, ByRef OptUseElasticToSVE As Boolean,
-            ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef OptDistApproach As Integer,
+            ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef OptDistApproach As Integer,
             ByRef MyWi As WallInstance, ByRef P3 As Project3D_Deep)
 
             ' Strip width 0.5 by default, 0.2 in the other unit systems

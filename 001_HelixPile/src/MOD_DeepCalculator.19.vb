@@ -9,8 +9,8 @@ Partial Module MOD_DeepCalculator
         ''' phi/2. It then spreads that load sideways over the widened strip, finds the elastic
         ''' vertical stress at each wall node, and adds the matching lateral load to the springs.
         ''' </summary>
-        Public Shared Sub StripSurcharge_ElasticToVerticalThenKa(ByRef S1 As Surcharge, ByRef MyN As Integer, ByRef MyW As WallResults,
-                                   ByRef MyST As Stage, ByRef LF As Double, ByRef DS As DesignSection, ByRef MyB As Boring, ByRef MySoils As List(Of Soil),
+        Public Shared Sub StripSurcharge_ElasticToVerticalThenKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef MyW As WallResults,
+                                   ByRef MyST As MOD_StageClass.Stage, ByRef LF As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
                                    ByRef tempUserCode As General_SoilCode, ByRef P3 As Project3D_Deep)
 
             If LF = 0 Then Exit Sub
@@ -132,7 +132,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub Surcharge_ApplySVE_toQ(ByRef MyW As WallResults, ByRef MyN As Integer, ByRef MyST As Stage, ByRef SVL() As Double, ByRef SVLI() As Double, ByRef SVR() As Double, ByRef SVRI() As Double,
+        Public Shared Sub Surcharge_ApplySVE_toQ(ByRef MyW As WallResults, ByRef MyN As Integer, ByRef MyST As MOD_StageClass.Stage, ByRef SVL() As Double, ByRef SVLI() As Double, ByRef SVR() As Double, ByRef SVRI() As Double,
                                                  ByRef iST As Integer, ByRef n As Integer)
 
 
@@ -169,13 +169,13 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub SurchargeApplyLateralFromVertical(ByRef MyW As WallResults, ByRef MyN As Integer, ByRef ST As Stage, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double)
+        Public Shared Sub SurchargeApplyLateralFromVertical(ByRef MyW As WallResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double)
             Dim EL As Integer = MyW.RES.EL.GetUpperBound(0)
             Surcharge_ApplySVE_toQ(MyW, MyN, ST, SVLJ, SVLI, SVRJ, SVRI, 0, EL)
         End Sub
 
 
-        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef ST As Stage, ByRef S As Surcharge, ByRef tempUserCode As General_SoilCode, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef S As MOD_Surcharges.Surcharge, ByRef tempUserCode As General_SoilCode, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef P3 As Project3D_Deep)
             '''CIRIA Report No. 104: Soil Mechanics in Sheet Pile Wall Design
             'see chapter 6.1
             With S

@@ -7,10 +7,10 @@ Partial Module MOD_DeepCalculator
         ''' from the boring at the wall position, as adjusted by that stage's soil zones. It then
         ''' sets the activation and submerged flags of each spring node for every stage.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines_WithSoilZones(ByVal MyB1 As Boring,
-       ByRef MyW As WallResults, ByRef MyST As List(Of Stage), ByRef MyGWT As GroundWater,
+        Public Shared Sub SetUp_SoilSpringStrengthsCustomLayerLines_WithSoilZones(ByVal MyB1 As BoringHelpers.Boring,
+       ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
        ByRef MySoils As List(Of Soil), ByRef UserSoilCode1 As General_SoilCode,
-      ByRef DS As DesignSection,
+      ByRef DS As MOD_DesignSection.DesignSection,
       ByRef CheckActivationsB As Boolean,
        ByRef Windex As Integer,
         ByRef Soils As List(Of Soil),
@@ -144,7 +144,7 @@ Partial Module MOD_DeepCalculator
         ''' Fills the left side spring properties (SpLI and SpLJ) for stage MyN from the layers of
         ''' MyB. Layers are indexed from 1.
         ''' </summary>
-        Public Shared Sub SetLeftSideSprings(ByRef MyB As Boring, ByRef MyN As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As List(Of Stage), ByRef UserSoilCode1 As General_SoilCode, ByRef DS As DesignSection, ByRef Soils As List(Of Soil), ByRef SUPROFS As List(Of SuProfile))
+        Public Shared Sub SetLeftSideSprings(ByRef MyB As BoringHelpers.Boring, ByRef MyN As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As List(Of MOD_StageClass.Stage), ByRef UserSoilCode1 As General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of Soil), ByRef SUPROFS As List(Of SuProfile))
 
             Dim NumLinesL As Integer
             Dim UndrainedAnalysisOn As Boolean

@@ -72,9 +72,9 @@ Partial Module MOD_DeepCalculator
         End Sub
 #End Region
 #Region "Setup SoilSprings CPT"
-        Public Shared Sub Setup_SoilSpringStrengthsCPT(ByRef MyW As WallResults, ByRef SL_EQ As Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As ProjectInformation, ByRef DS As DesignSection,
-                                                       ByRef UserSoilCode1 As General_SoilCode, ByRef MyCPT As List(Of CPTlog), ByRef MyN As Integer, ByRef MySoils As List(Of Soil), ByRef MyST As Stage,
-                                                       ByRef Borings As List(Of Boring))
+        Public Shared Sub Setup_SoilSpringStrengthsCPT(ByRef MyW As WallResults, ByRef SL_EQ As Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection,
+                                                       ByRef UserSoilCode1 As General_SoilCode, ByRef MyCPT As List(Of CPTlog), ByRef MyN As Integer, ByRef MySoils As List(Of Soil), ByRef MyST As MOD_StageClass.Stage,
+                                                       ByRef Borings As List(Of BoringHelpers.Boring))
             ' The CPT index must lie within the list, otherwise no CPT adjustment is made for this
             ' stage.
             If DS.CPTindex >= 0 Then
@@ -89,7 +89,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
         Public Shared Sub SetUp_SoilSpringStrengthsCPTbase(ByRef MyW As WallResults, ByRef MyCPT As CPTlog, ByRef SL_EQ As Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As ProjectInformation,
-                                                           ByRef tempUserCode As General_SoilCode, ByRef MyN As Integer, ByRef YgroundInit As Double, ByRef MySoils As List(Of Soil), ByRef MyST As Stage)
+                                                           ByRef tempUserCode As General_SoilCode, ByRef MyN As Integer, ByRef YgroundInit As Double, ByRef MySoils As List(Of Soil), ByRef MyST As MOD_StageClass.Stage)
             ' Each node carries four springs: left I/J and right I/J. Left springs use SvL and
             ' right springs use SvR. Column 0 is the initial stress and column MyN is the current
             ' stage. Only active springs are adjusted.
@@ -110,7 +110,7 @@ Partial Module MOD_DeepCalculator
         End Sub
         Public Shared Sub Setup_SoilSpringStrengthCPT(ByRef YgroundInit As Double, ByRef MyEL As Double, ByRef MySP As MOD_SoilSpringDeepEX.SoilSpring, ByRef MyCPT As CPTlog, ByRef MyN As Integer,
                                                       ByRef SL_EQ As Soil_Equations, ByRef tempUserCode As General_SoilCode, ByRef MySVE As Double, ByRef IsRAD As Boolean,
-                                                      ByRef MyI As ProjectInformation, ByRef MySVEcurrent As Double, ByRef MySoils As List(Of Soil), ByRef MyST As Stage)
+                                                      ByRef MyI As ProjectInformation, ByRef MySVEcurrent As Double, ByRef MySoils As List(Of Soil), ByRef MyST As MOD_StageClass.Stage)
             ' This is the depth below the initial ground level. For example, ground 12 and node 5
             ' give 7. The CPT is indexed by this depth, not by elevation.
             Dim Elevation As Double = YgroundInit - MyEL
@@ -176,12 +176,12 @@ Partial Module MOD_DeepCalculator
                 Next
             Next
         End Sub
-        Public Shared Sub RecheckSoilSpringAct(ByRef MyW As WallResults, ByRef MyST As List(Of Stage))
+        Public Shared Sub RecheckSoilSpringAct(ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage))
             For MyN = 0 To MyST.Count - 1
                 RecheckSoilSpringAct(MyW, MyST(MyN), MyN)
             Next
         End Sub
-        Public Shared Sub RecheckSoilSpringAct(ByRef MyW As WallResults, ByRef MyST As Stage, ByRef MyN As Integer)
+        Public Shared Sub RecheckSoilSpringAct(ByRef MyW As WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyN As Integer)
             On Error Resume Next
             'This subroutine check's if the element has been slit in a new element. If so, the new element might be deactivated 
             Dim Y0 As Double = ModMain.Y_Surface(MyW.RES.x, MyST)
@@ -211,7 +211,7 @@ Partial Module MOD_DeepCalculator
             Next
         End Sub
 
-        Public Shared Sub SetUp_SuSVE_ClayStrengthsAllStages(ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As List(Of Stage),
+        Public Shared Sub SetUp_SuSVE_ClayStrengthsAllStages(ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As List(Of MOD_StageClass.Stage),
                                                              ByRef UserSoilCode1 As General_SoilCode, ByRef OptUpdateSu As Boolean, ByRef MyI As ProjectInformation)
             ' Without OptUpdateSu, every stage takes its clay strength from the stresses in column
             ' MyNo. With it, each stage uses its own stress column. Stages with UndrainedAnalysis
@@ -230,7 +230,7 @@ Partial Module MOD_DeepCalculator
                 Next
             End If
         End Sub
-        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As Stage,
+        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As MOD_StageClass.Stage,
                                                     ByRef UserSoilCode1 As General_SoilCode, ByRef MyI As ProjectInformation)
             Dim F_Su As Double
             ' F_Su comes from the stage's single soil code, or from the user code when multiple
@@ -244,7 +244,7 @@ Partial Module MOD_DeepCalculator
             End If
             SetUp_SuSVE_ClayStrengths(MyN, MyNo, MyW, MySoils, MyST, F_Su, MyI)
         End Sub
-        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As Stage,
+        Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As MOD_StageClass.Stage,
                                                     ByRef LF_Su As Double, ByRef MyI As ProjectInformation)
 
             Dim ClaySoilsUsingClaySVE As Integer
@@ -281,7 +281,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
         Public Shared Sub SetUpClaySoilSpringC_ForSuSVE(ByRef S As MOD_SoilSpringDeepEX.SoilSpring, ByRef MyN As Integer, ByRef LF_Su As Double, ByRef SVE_0 As Double, ByRef MySoils As List(Of Soil),
-                                                        ByRef MyST As Stage, ByRef MyI As ProjectInformation)
+                                                        ByRef MyST As MOD_StageClass.Stage, ByRef MyI As ProjectInformation)
             ' Inactive springs keep their strength for this stage.
             If S.IsActive(MyN) = False Then Exit Sub
             If MySoils(S.SoilIndex(MyN)).SoilType = 1 AndAlso MySoils(S.SoilIndex(MyN)).UseClaySVEslope = True Then
@@ -316,8 +316,8 @@ Partial Module MOD_DeepCalculator
         End Sub
 
 
-        Public Shared Sub SetUp_SoilSpringStandardProperties(ByRef MyB As Boring, ByRef MyW As WallResults, ByRef MyST As List(Of Stage), ByRef MyGWT As GroundWater,
-                                                             ByRef MySoils As List(Of Soil), ByRef DS As DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
+        Public Shared Sub SetUp_SoilSpringStandardProperties(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
+                                                             ByRef MySoils As List(Of Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
                                                              ByRef UseCustomLineMode As Boolean, ByRef Winst As WallInstance, ByRef MyScratch As ScratchWriter, ByRef P3 As Project3D_Deep,
                                                              ByRef UserSoilCode1 As General_SoilCode)
 
@@ -344,8 +344,8 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
 
-        Public Shared Sub SetUp_SoilSpringStandardProp_BASE(ByRef MyB As Boring, ByRef MyW As WallResults, ByRef MyST As List(Of Stage), ByRef MyGWT As GroundWater,
-                                                            ByRef MySoils As List(Of Soil), ByRef UserSoilCode1 As General_SoilCode, ByRef DS As DesignSection, ByRef CheckActivationsB As Boolean,
+        Public Shared Sub SetUp_SoilSpringStandardProp_BASE(ByRef MyB As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
+                                                            ByRef MySoils As List(Of Soil), ByRef UserSoilCode1 As General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean,
                                                             ByRef Soils As List(Of Soil), ByRef SUPROFS As List(Of SuProfile))
             Dim nL As Integer = MyB.Nlayers()
             Dim ns As Integer = MyST.Count - 1
@@ -362,8 +362,8 @@ Partial Module MOD_DeepCalculator
             Next
 
         End Sub
-        Public Shared Sub SetUp_SoilSpringStandardProp_BASE_WithZones(ByRef MyB1 As Boring, ByRef MyW As WallResults, ByRef MyST As List(Of Stage), ByRef MyGWT As GroundWater,
-                                                                      ByRef MySoils As List(Of Soil), ByRef DS As DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer)
+        Public Shared Sub SetUp_SoilSpringStandardProp_BASE_WithZones(ByRef MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
+                                                                      ByRef MySoils As List(Of Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer)
 
             Dim ns As Integer = MyST.Count - 1
             Dim T1 As Double
@@ -452,8 +452,8 @@ Partial Module MOD_DeepCalculator
             Next
 
         End Sub
-        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal MyB1 As Boring, ByRef MyW As WallResults, ByRef MyST As List(Of Stage), ByRef MyGWT As GroundWater,
-                                                                       ByRef MySoils As List(Of Soil), ByRef DS As DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
+        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal MyB1 As BoringHelpers.Boring, ByRef MyW As WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByRef MyGWT As GroundWater,
+                                                                       ByRef MySoils As List(Of Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
                                                                        ByRef Winst As WallInstance, ByRef P3 As Project3D_Deep)
             'Here we generate a boring at the wall coordinates as a function of the custom surface lines
 

@@ -11,7 +11,7 @@ Partial Module MOD_DesignSection
 #Region "Drawing"
 
     'Draws A Typical Stage of the Excavation
-    Public Sub PrintStageSketch(ByRef MyF As Printing.PrintPageEventArgs, ByVal MyN As Integer, ByRef MyS As Stage,
+    Public Sub PrintStageSketch(ByRef MyF As Printing.PrintPageEventArgs, ByVal MyN As Integer, ByRef MyS As MOD_StageClass.Stage,
                                 ByRef MyI As ProjectInformation, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Zo As Integer,
                                 ByRef MyWidth As Integer, ByRef MyHeight As Integer, Show_Env As Boolean, Fill_Env As Boolean, ByRef DS As DesignSection,
                                 ByRef Show_InfoOnSideB As Boolean, ByVal Show_AssumtionsInBottomB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByVal OptShowY As Boolean)
@@ -46,7 +46,7 @@ Partial Module MOD_DesignSection
     End Sub
 
     Sub DrawStageSurface(ByRef g As Graphics, ByVal MyXo As Integer, ByVal MyZo As Integer,
-                         ByRef MyS As Stage, ByRef MyI As ProjectInformation,
+                         ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInformation,
                          ByRef MyG As GraphSetting, ByRef DS As DesignSection, ByRef MyFont As Font)
 
         Dim npL As Integer
@@ -235,7 +235,7 @@ Partial Module MOD_DesignSection
         Next i
 
     End Sub
-    Public Sub DrawPileCaps(ByRef g As Graphics, ByRef MyFT As List(Of Footing),
+    Public Sub DrawPileCaps(ByRef g As Graphics, ByRef MyFT As List(Of MOD_Footings.Footing),
                             ByRef MyG As GraphSetting, MyI As ProjectInformation, ByVal MyXo As Integer,
                                 ByVal MyYo As Integer, ByVal SCLLOAD As Double, ByRef StageCur As Integer,
                                 ByRef ShowTransparentB As Boolean, ByRef TranLevel1 As Integer, ByRef ShowStressCheckB As Boolean,

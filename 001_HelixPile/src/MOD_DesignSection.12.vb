@@ -118,7 +118,7 @@ Partial Module MOD_DesignSection
         End If
 
     End Sub
-    Public Sub DrawTieback(ByRef g As Graphics, MySP As Support, MyTB As MOD_Tiebacks.Tieback, MyStage As Integer, Xo As Integer, Yo As Integer,
+    Public Sub DrawTieback(ByRef g As Graphics, MySP As ModMain.Support, MyTB As MOD_Tiebacks.Tieback, MyStage As Integer, Xo As Integer, Yo As Integer,
                        ByRef MyG As MODgraphs.GraphSetting,
                            MyI As MODprojectInfo.ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer,
                        ByRef MyFont As System.Drawing.Font)
@@ -269,7 +269,7 @@ Partial Module MOD_DesignSection
     ''' Type 0 gives the overall check, 1 STR and 2 GEO; StressResultB 0 gives the stage value, 1
     ''' the envelope maximum and 2 the global maximum.
     ''' </summary>
-    Function SupportStressColor(ByRef MySP As Support, ByRef MyN As Integer, ByRef Type As Integer, ByRef StressResultB As Integer) As System.Drawing.Color
+    Function SupportStressColor(ByRef MySP As ModMain.Support, ByRef MyN As Integer, ByRef Type As Integer, ByRef StressResultB As Integer) As System.Drawing.Color
         Dim mycolor As System.Drawing.Color
         Dim id As Double
         Try
@@ -326,7 +326,7 @@ Partial Module MOD_DesignSection
 
     End Sub
 
-    Public Sub ModifyUnits_Supports(ByRef S As Support, U As UnitConversion, DoRound As Boolean, ByRef DS As DesignSection)
+    Public Sub ModifyUnits_Supports(ByRef S As ModMain.Support, U As ModMain.UnitConversion, DoRound As Boolean, ByRef DS As DesignSection)
 
         Dim i As Integer
 
@@ -407,7 +407,7 @@ Partial Module MOD_DesignSection
     ''' Each support is resized to N through the single-support overload; an empty array does
     ''' nothing.
     ''' </summary>
-    Public Sub REDIM_Support_Results(N As Integer, ByRef MySP() As Support)
+    Public Sub REDIM_Support_Results(N As Integer, ByRef MySP() As ModMain.Support)
         Dim i As Integer
         For i = 0 To MySP.GetUpperBound(0)
             REDIM_Support_Results(N, MySP(i))

@@ -6,7 +6,7 @@ Partial Module MOD_DesignSection
     ''' up to N are kept, and a longer array is cut, so with six slots the entries at 4 and 5 are
     ''' lost.
     ''' </summary>
-    Public Sub REDIM_Support_Results(N As Integer, ByRef MySP As Support)
+    Public Sub REDIM_Support_Results(N As Integer, ByRef MySP As ModMain.Support)
 
         'SET CURRENT ARRAY SIZE
         ReDim Preserve MySP.Fx(N)
@@ -52,7 +52,7 @@ Partial Module MOD_DesignSection
     ''' Applies the same resize to every support in the array. An empty array has upper bound -1, so
     ''' nothing runs.
     ''' </summary>
-    Public Sub REDIM_Support_Parameters(N As Integer, ByRef MySP() As Support)
+    Public Sub REDIM_Support_Parameters(N As Integer, ByRef MySP() As ModMain.Support)
 
         Dim i As Integer
 
@@ -65,7 +65,7 @@ Partial Module MOD_DesignSection
     ''' Resizes the per-case input flags and values as well as the results. Added slots start as
     ''' False or zero until set.
     ''' </summary>
-    Public Sub REDIM_Support_Parameters(N As Integer, ByRef MySP As Support)
+    Public Sub REDIM_Support_Parameters(N As Integer, ByRef MySP As ModMain.Support)
 
         'SET CURRENT ARRAY SIZE
         ReDim Preserve MySP.IsActive(N)

@@ -18,7 +18,7 @@ Partial Module MOD_DesignSection
     ''' ratio scale, the assumptions and soil code tables, the legend, the axes and the title. Each
     ''' part sits in its own Try, so a failure in one still lets the others draw.
     ''' </summary>
-    Public Sub UpdateExcavationStagesOnlyPileLateral(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As Stage, ByRef MyI As ProjectInformation, ByRef MyG As GraphSetting, ByRef MyN As Integer, Xo As Integer, Zo As Integer, ShowInfoOnSideB As Boolean, Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByRef Show_AssumptionsB As Boolean, ByRef MyPile As Pile, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef OptLatResultToShow As Integer, ByRef MyGraphWidth As Integer, ByRef AddDescribe As String, ByRef OptAxisType As Integer)
+    Public Sub UpdateExcavationStagesOnlyPileLateral(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As MOD_StageClass.Stage, ByRef MyI As ProjectInformation, ByRef MyG As GraphSetting, ByRef MyN As Integer, Xo As Integer, Zo As Integer, ShowInfoOnSideB As Boolean, Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByRef Show_AssumptionsB As Boolean, ByRef MyPile As Pile, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef OptLatResultToShow As Integer, ByRef MyGraphWidth As Integer, ByRef AddDescribe As String, ByRef OptAxisType As Integer)
 
         Dim GraphScaleGeneral As Double = 20 ' drawing scale: 20 kN/m per cm, or 0.5 kN/in per inch in US system
         Dim GraphScaleGeneralM As Double = 20 ' drawing scale: 20 kN/m per cm, or 0.5 kN/in per inch in US system
@@ -634,7 +634,7 @@ Partial Module MOD_DesignSection
         G.Ymin = G.Ymin + DZ
 
     End Sub
-    Public Sub Move_LineLoad(ByRef MyL As LineLoad, DX As Double, DZ As Double)
+    Public Sub Move_LineLoad(ByRef MyL As LineLoads.LineLoad, DX As Double, DZ As Double)
 
         Dim J As Integer
         ' The loop bound comes from Pz while the values shifted are in Z, so Z must have at least
@@ -651,7 +651,7 @@ Partial Module MOD_DesignSection
 
     End Sub
 
-    Public Sub Move_StageWaterPoints(ByRef S As Stage, DX As Double, DZ As Double)
+    Public Sub Move_StageWaterPoints(ByRef S As MOD_StageClass.Stage, DX As Double, DZ As Double)
 
         Dim I, J As Integer
         Dim NI As Double, NJ As Double
@@ -675,7 +675,7 @@ Partial Module MOD_DesignSection
 
 
     End Sub
-    Public Sub Move_Stage(ByRef S As Stage, DX As Double, DZ As Double)
+    Public Sub Move_Stage(ByRef S As MOD_StageClass.Stage, DX As Double, DZ As Double)
         Dim J As Integer
         Dim N As Integer = S.SurfaceL.GetUpperBound(0)
         For J = 0 To N
@@ -684,7 +684,7 @@ Partial Module MOD_DesignSection
             S.SurfaceL(J).Y = S.SurfaceL(J).Y + DZ
         Next
     End Sub
-    Public Sub Move_Borings(ByRef B As List(Of Boring), DX As Double, Dz As Double)
+    Public Sub Move_Borings(ByRef B As List(Of BoringHelpers.Boring), DX As Double, Dz As Double)
 
         Dim I, J, N, MyLay As Integer
         Dim XMAX As Integer = B.Count - 1
@@ -701,7 +701,7 @@ Partial Module MOD_DesignSection
 
     End Sub
 
-    Public Sub Move_Boring(ByRef B As Boring, DX As Double, Dz As Double)
+    Public Sub Move_Boring(ByRef B As BoringHelpers.Boring, DX As Double, Dz As Double)
 
         Dim J, N, MyLay As Integer
 

@@ -14,7 +14,7 @@ Partial Module MOD_DesignSection
 
 
         ' Add stage
-        Public Sub AddStage(ByRef ST() As Stage, ByVal MyN As Integer)
+        Public Sub AddStage(ByRef ST() As MOD_StageClass.Stage, ByVal MyN As Integer)
             Dim i As Integer
             Dim N1 As Integer
 
@@ -124,7 +124,7 @@ Partial Module MOD_DesignSection
         End Sub
 
         ' Add stage for first run (similar to AddStage, but just for 1st run) Note. This is to make code cleaner
-        Public Sub AddStage_ForStage(ByRef ST() As Stage, ByVal MyN As Integer, ByVal CopyCustomSlopes As Boolean)
+        Public Sub AddStage_ForStage(ByRef ST() As MOD_StageClass.Stage, ByVal MyN As Integer, ByVal CopyCustomSlopes As Boolean)
             Dim i As Integer
             Dim N1 As Integer
 
@@ -169,7 +169,7 @@ Partial Module MOD_DesignSection
 
 
         'Add stage for surchages
-        Public Sub AddStageForSurcharges(ByRef MySU As List(Of Surcharge), MyN As Integer)
+        Public Sub AddStageForSurcharges(ByRef MySU As List(Of MOD_Surcharges.Surcharge), MyN As Integer)
 
             ' Each surcharge appends its own stage, so MyN is not needed here.
             For i As Integer = 0 To MySU.Count - 1
@@ -178,7 +178,7 @@ Partial Module MOD_DesignSection
 
         End Sub
         'Add stage for all line loads
-        Public Sub AddStageForLineLoads(ByRef MyL As List(Of LineLoad), MyN As Integer)
+        Public Sub AddStageForLineLoads(ByRef MyL As List(Of LineLoads.LineLoad), MyN As Integer)
             Dim N1 As Integer
 
             ' Arrays must already have upper bound MyN - 1. The new entry copies the previous
@@ -197,7 +197,7 @@ Partial Module MOD_DesignSection
         End Sub
 
         'Delete stage
-        Public Sub DeleteStage(ByRef ST() As Stage, ByVal MyN As Integer)
+        Public Sub DeleteStage(ByRef ST() As MOD_StageClass.Stage, ByVal MyN As Integer)
             Dim i As Integer
 
             ' N1 is the last stage index before anything is removed. Del_Stage shrinks ST first,
@@ -283,7 +283,7 @@ Partial Module MOD_DesignSection
         End Sub
 
         'Delete stage of all ST variables at allotted stage = MyN
-        Public Sub Del_Stage(ByRef ST() As Stage, ByVal MyN As Integer, ByRef IncludeCustomSlopes As Boolean)
+        Public Sub Del_Stage(ByRef ST() As MOD_StageClass.Stage, ByVal MyN As Integer, ByRef IncludeCustomSlopes As Boolean)
             Dim i, j, k, N1 As Integer
             N1 = ST.GetUpperBound(0)
 
@@ -316,7 +316,7 @@ Partial Module MOD_DesignSection
         End Sub
 
         'Delete stage of all LineLoads from list L at allotted stage = MyN
-        Public Sub Del_Stage_LineLoads(ByRef L As List(Of LineLoad), ByVal MyN As Integer, ByVal nST As Integer)
+        Public Sub Del_Stage_LineLoads(ByRef L As List(Of LineLoads.LineLoad), ByVal MyN As Integer, ByVal nST As Integer)
             Dim i, j, k, N1 As Integer
 
             N1 = L.Count - 1
@@ -348,7 +348,7 @@ Partial Module MOD_DesignSection
         End Sub
 
         'Delete stage of all Surcharges from list L at allotted stage = MyN
-        Public Sub Del_Stage_Surcharges(ByRef S As List(Of Surcharge), ByVal MyN As Integer, ByVal nST As Integer)
+        Public Sub Del_Stage_Surcharges(ByRef S As List(Of MOD_Surcharges.Surcharge), ByVal MyN As Integer, ByVal nST As Integer)
             Dim N1 As Integer = S.Count - 1
 
             'If MyN is < total number of stages then shift all ST variables up
@@ -364,7 +364,7 @@ Partial Module MOD_DesignSection
         End Sub
 
         'Insert stage
-        Public Sub InsertStage(ByRef ST() As Stage, ByVal MyN As Integer)
+        Public Sub InsertStage(ByRef ST() As MOD_StageClass.Stage, ByVal MyN As Integer)
             'Add stage to arrays
             Dim n1, i As Integer
             Dim NameLT As String
@@ -460,7 +460,7 @@ Partial Module MOD_DesignSection
 
         End Sub
 
-        Public Sub CopyStage_Surface(ByRef ST() As Stage, MyN1 As Integer, MyN2 As Integer)
+        Public Sub CopyStage_Surface(ByRef ST() As MOD_StageClass.Stage, MyN1 As Integer, MyN2 As Integer)
             Dim i As Integer
 
             Dim n1 As Integer = ST(MyN1).SurfaceL.GetUpperBound(0)
@@ -475,7 +475,7 @@ Partial Module MOD_DesignSection
             CopyStage_Methods(ST(MyN1), ST(MyN2), False, True, False)
         End Sub
 
-        Public Sub CopyStage_Surfaces(ByRef ST1 As Stage, ByRef ST2 As Stage, ByRef CopyMethodsB As Boolean)
+        Public Sub CopyStage_Surfaces(ByRef ST1 As MOD_StageClass.Stage, ByRef ST2 As MOD_StageClass.Stage, ByRef CopyMethodsB As Boolean)
             Dim i As Integer
 
             Dim n1 As Integer = ST1.SurfaceL.GetUpperBound(0)
@@ -506,13 +506,13 @@ Partial Module MOD_DesignSection
             End If
         End Sub
 
-        Public Sub CopyStage_Surcharges(ByRef S As List(Of Surcharge), MyN1 As Integer, MyN2 As Integer)
+        Public Sub CopyStage_Surcharges(ByRef S As List(Of MOD_Surcharges.Surcharge), MyN1 As Integer, MyN2 As Integer)
             For i As Integer = 0 To S.Count - 1
                 Call S(i).CopyStage(MyN1, MyN2)
             Next
         End Sub
 
-        Public Sub CopyStage_LineLoads(ByRef L As List(Of LineLoad), MyN1 As Integer, MyN2 As Integer)
+        Public Sub CopyStage_LineLoads(ByRef L As List(Of LineLoads.LineLoad), MyN1 As Integer, MyN2 As Integer)
             Dim N1 As Integer = L.Count - 1
             Dim j2, j1 As Integer
             j1 = MyN1 : j2 = MyN2

@@ -7,7 +7,7 @@ Partial Module MOD_DesignSection
         ''' settings are created on it before copying. ST1.HelicalSettings must already exist,
         ''' because only ST2's is created when missing.
         ''' </summary>
-        Public Sub CopyStage_Methods(ByRef ST1 As Stage, ByRef ST2 As Stage, ByRef CopySoilCodeOptionsB As Boolean, ByRef CopyCustomPressuresB As Boolean, ByRef CopyCustomSlopeSurfaces As Boolean)
+        Public Sub CopyStage_Methods(ByRef ST1 As MOD_StageClass.Stage, ByRef ST2 As MOD_StageClass.Stage, ByRef CopySoilCodeOptionsB As Boolean, ByRef CopyCustomPressuresB As Boolean, ByRef CopyCustomSlopeSurfaces As Boolean)
             If ST2.HelicalSettings Is Nothing Then
                 ST2.HelicalSettings = New Helical_Analysis_Settings(GeneralInfo())
             End If

@@ -619,7 +619,7 @@ Partial Module MOD_DesignSection
         ''' <param name="i_EXC1"></param>
         ''' <returns></returns>
         ''' <remarks>If TRUE then an excavation will be done</remarks>
-        Function CheckIsLevel(ByRef MyST As Stage, ByVal i_EXC1 As Integer) As Boolean
+        Function CheckIsLevel(ByRef MyST As MOD_StageClass.Stage, ByVal i_EXC1 As Integer) As Boolean
 
 
             ' Returns True only if some segment has an end off the last point's elevation and

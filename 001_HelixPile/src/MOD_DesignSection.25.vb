@@ -23,8 +23,8 @@ Partial Module MOD_DesignSection
     Partial Public Class DesignSection
 
         Public SoilNails As New List(Of Object)
-        Public LineLoads As New List(Of LineLoad)
-        Public Surcharges As New List(Of Surcharge)
+        Public LineLoads As New List(Of LineLoads.LineLoad)
+        Public Surcharges As New List(Of MOD_Surcharges.Surcharge)
         Public Supports As New List(Of Pile)
         Public LayerLines As New List(Of SurfaceLine)
         Public PorePressureLines As New List(Of SurfaceLine)
@@ -33,7 +33,7 @@ Partial Module MOD_DesignSection
         Public iCritFoot As Integer = -1
         Public iCritFTpile As Integer = -1
         Public Soil_Equation As Soil_Equations = New Soil_Equations
-        Public Footings As New List(Of Footing)
+        Public Footings As New List(Of MOD_Footings.Footing)
         Public SoilZones As New List(Of SoilZone)
         Public Soil_Changes As New List(Of SOIL_CHANGE)
         Public StoneColumns As New List(Of StoneColumn)
@@ -263,7 +263,7 @@ Partial Module MOD_DesignSection
         ''' custom line mode the profile comes from the first layer line instead, so LayerLines must
         ''' not be empty.
         ''' </summary>
-        Public Function BoringAtX(ByRef X As Double, ByRef MyN As Integer, ByRef MySoils As List(Of Soil)) As Boring
+        Public Function BoringAtX(ByRef X As Double, ByRef MyN As Integer, ByRef MySoils As List(Of Soil)) As BoringHelpers.Boring
 
 
             Dim Baux As Boring = New Boring(False)
@@ -482,7 +482,7 @@ L0:
         ''' Gives the undrained strength at (X, Z) for stage MyN, starting from MySoil.c. With
         ''' UseTopOFlayerSu, that value is returned unchanged and no strength factor is applied.
         ''' </summary>
-        Public Function SoilSuAt_XYZ(ByVal MyN As Integer, ByVal X As Double, ByVal Z As Double, ByRef MyST As Stage, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode,
+        Public Function SoilSuAt_XYZ(ByVal MyN As Integer, ByVal X As Double, ByVal Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode,
                                      ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef MySoil As Soil, ByRef DS As DesignSection) As Double
 
             Dim MyLayerIndex As Integer
@@ -605,7 +605,7 @@ L4:
         ''' </summary>
         Public Function PileCapWizard(ByRef MyShape As Integer, ByRef r1 As Double, ByRef Bx As Double, ByRef By As Double, ByRef z As Double, ByRef nx As Integer, ByRef ny As Integer,
                                       ByRef Champher As Double, ByRef SpaceFactor As Double, ByRef Xcap As Double, ByRef Ycap As Double, ByRef UseDSpile As Boolean, ByRef PileL As Double, ByRef GenPileType As Integer, ByRef HelIndx As Integer,
-                                      ByRef NonHelxInteger As Integer, UsePileSpacingB As Boolean) As Footing
+                                      ByRef NonHelxInteger As Integer, UsePileSpacingB As Boolean) As MOD_Footings.Footing
             Dim MyFooting As Footing
             Dim m As Double = 1.5
             ' Unit systems above 1 use 0.5 instead of 1.5.

@@ -13,7 +13,7 @@ Imports DeepFND
 Partial Module MOD_DesignSection
     Partial Public Class DesignSection
 
-        Public Function GenRectPileCapIfNotExists(ByRef nX As Integer, ByRef ny As Integer, ByVal SpaceFactor As Double, ByRef ProtoPile As Helical_Pile) As Footing
+        Public Function GenRectPileCapIfNotExists(ByRef nX As Integer, ByRef ny As Integer, ByVal SpaceFactor As Double, ByRef ProtoPile As Helical_Pile) As MOD_Footings.Footing
             Dim FF As New Footing
             Dim myDside As Double
             Dim x_MyPile As Double
@@ -89,7 +89,7 @@ Partial Module MOD_DesignSection
         End Function
 
 
-        Public Function GenRectPileCapFixedDimensions(ByRef nX As Integer, ByRef ny As Integer, ByRef Bx As Double, ByRef By As Double, ByRef ProtoPile As Helical_Pile) As Footing
+        Public Function GenRectPileCapFixedDimensions(ByRef nX As Integer, ByRef ny As Integer, ByRef Bx As Double, ByRef By As Double, ByRef ProtoPile As Helical_Pile) As MOD_Footings.Footing
             Dim FF As New Footing
             Dim myDside As Double
             Dim x_MyPile As Double
@@ -180,7 +180,7 @@ Partial Module MOD_DesignSection
 
             GenRectPileCapFixedDimensions = FF
         End Function
-        Public Function GenPileCapTriangular(ByRef Bx As Double, ByRef By As Double, ByRef SideOffset As Double, ByRef ProtoPile As Helical_Pile, ByRef XpileCap As Double, ByRef YpileCap As Double) As Footing
+        Public Function GenPileCapTriangular(ByRef Bx As Double, ByRef By As Double, ByRef SideOffset As Double, ByRef ProtoPile As Helical_Pile, ByRef XpileCap As Double, ByRef YpileCap As Double) As MOD_Footings.Footing
             Dim FF As New Footing
             Dim myDside As Double
             Dim PileLength As Double
@@ -248,7 +248,7 @@ Partial Module MOD_DesignSection
             GenPileCapTriangular = FF
         End Function
 
-        Public Function GenPileCapCircular(ByRef D1 As Double, ByRef PileSpaceFactor As Double, ByRef SideClear As Double, ByRef ProtoPile As Helical_Pile, ByRef XpileCap As Double, ByRef YpileCap As Double) As Footing
+        Public Function GenPileCapCircular(ByRef D1 As Double, ByRef PileSpaceFactor As Double, ByRef SideClear As Double, ByRef ProtoPile As Helical_Pile, ByRef XpileCap As Double, ByRef YpileCap As Double) As MOD_Footings.Footing
             Dim FF As New Footing
             Dim PileSpacingCalculated As Double
             Dim myDside As Double
@@ -638,7 +638,7 @@ Partial Module MOD_DesignSection
             End If
             Return False
         End Function
-        Public Function RecommendApplyFEMko(ByRef Borings As List(Of Boring)) As Boolean
+        Public Function RecommendApplyFEMko(ByRef Borings As List(Of BoringHelpers.Boring)) As Boolean
             Try
                 If UseCustomLineMode Then
                     For Each LL In LayerLines

@@ -5,7 +5,7 @@ Partial Module MOD_DesignSection
     ''' line, then the driving and resisting choices, with DIVS closing each part. Values are
     ''' rounded for display, e.g. a multiplier of 1.23456 shows as 1.235.
     ''' </summary>
-    Public Function GET_ClassicalAssumptions(ByRef ST As Stage, ByRef DIVS As String) As String
+    Public Function GET_ClassicalAssumptions(ByRef ST As MOD_StageClass.Stage, ByRef DIVS As String) As String
         Dim SoilCode_Index As Integer = ST.SoilCode_Index
         Dim SoilCode_Case As Integer = ST.SoilCode_Case
         Dim DriveS As String
@@ -259,7 +259,7 @@ Partial Module MOD_DesignSection
     ''' crosses them, drop duplicate points, add cut vertices that lie below the surface, then lower
     ''' every surface point inside each cut span onto the cut.
     ''' </summary>
-    Public Sub PerformExcavation(ByVal MyN As Integer, ByRef MyST As Stage, ByRef Xcut() As Double, ByVal Ycut() As Double)
+    Public Sub PerformExcavation(ByVal MyN As Integer, ByRef MyST As MOD_StageClass.Stage, ByRef Xcut() As Double, ByVal Ycut() As Double)
         Dim Nold As Integer
         Dim i As Integer
         Dim ii As Integer
@@ -426,7 +426,7 @@ ContSTEPS:
     ''' Mirror of PerformExcavation: the surface is raised to the fill polyline Xcut/Ycut, never
     ''' lowered. It uses the same passes and the same ascending-X assumption.
     ''' </summary>
-    Public Sub PerformBackfill(ByVal MyN As Integer, ByRef MyST As Stage, ByRef Xcut() As Double, ByVal Ycut() As Double)
+    Public Sub PerformBackfill(ByVal MyN As Integer, ByRef MyST As MOD_StageClass.Stage, ByRef Xcut() As Double, ByVal Ycut() As Double)
         Dim Nold As Integer
         Dim i As Integer
         Dim ii As Integer

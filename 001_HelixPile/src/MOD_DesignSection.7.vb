@@ -113,7 +113,7 @@ Partial Module MOD_DesignSection
     End Sub
 #End Region
 #Region "line load"
-        Public Sub AddNewSurfaceLineLoad(ByRef MyL As List(Of LineLoad), ByVal FirstLoad As Boolean, ByVal MyX1 As Double, ByVal MyY1 As Double, ByVal MyQz As Double, ByVal MyQx As Double, ByVal nSectionCur As Integer)
+        Public Sub AddNewSurfaceLineLoad(ByRef MyL As List(Of LineLoads.LineLoad), ByVal FirstLoad As Boolean, ByVal MyX1 As Double, ByVal MyY1 As Double, ByVal MyQz As Double, ByVal MyQx As Double, ByVal nSectionCur As Integer)
             ' Nstages is refreshed from the Stages array so every per-stage array below matches
             ' the current stage count.
             Project3D.DesignSections(nSectionCur).Nstages = Project3D.DesignSections(nSectionCur).Stages.GetUpperBound(0)
@@ -158,7 +158,7 @@ Partial Module MOD_DesignSection
 #End Region
 #Region "surcharge"
 
-    Public Sub AddNewSurfaceSurcharge(ByRef MySUR As List(Of Surcharge), ByVal MyX1 As Double, ByVal MyY1 As Double, ByVal MyX2 As Double, ByVal MyY2 As Double, ByVal MyQz As Double, ByVal MyQx As Double, ByVal nSectionCur As Integer)
+    Public Sub AddNewSurfaceSurcharge(ByRef MySUR As List(Of MOD_Surcharges.Surcharge), ByVal MyX1 As Double, ByVal MyY1 As Double, ByVal MyX2 As Double, ByVal MyY2 As Double, ByVal MyQz As Double, ByVal MyQx As Double, ByVal nSectionCur As Integer)
             DesignSections(nSectionCur).Nstages = DesignSections(nSectionCur).Stages.GetUpperBound(0)
             Dim idot As Integer
             Dim nStages1, StageCur As Integer
@@ -216,21 +216,21 @@ Partial Module MOD_DesignSection
     ''' <summary>
     ''' Resets the list to a single surcharge with stage data sized to the section's stages.
     ''' </summary>
-    Public Sub RedimMySurcharges(ByRef SUR As List(Of Surcharge), ByRef DS As DesignSection)
+    Public Sub RedimMySurcharges(ByRef SUR As List(Of MOD_Surcharges.Surcharge), ByRef DS As DesignSection)
         SUR.Clear()
         Dim nStages1 As Integer
         nStages1 = DS.Stages.GetUpperBound(0)
         SUR.Add(New Surcharge)
         SUR(0).CreateStages(nStages1)
     End Sub
-    Public Sub Redim_SurchargeNstages(ByRef SUR As Surcharge, ByVal Nstages As Integer)
+    Public Sub Redim_SurchargeNstages(ByRef SUR As MOD_Surcharges.Surcharge, ByVal Nstages As Integer)
         SUR.RedimPreserveStages(Nstages)
     End Sub
     ''' <summary>
     ''' For each stage, sets Z1 and Z2 to the ground elevation under X1 and X2 on that stage's
     ''' surface. MyS.Q needs at least as many entries as MyST.
     ''' </summary>
-    Public Sub AdjustSurfaceSurcharge(ByRef MyS As Surcharge, ByRef MyST() As Stage, ByRef DS As DesignSection)
+    Public Sub AdjustSurfaceSurcharge(ByRef MyS As MOD_Surcharges.Surcharge, ByRef MyST() As MOD_StageClass.Stage, ByRef DS As DesignSection)
         Dim JS As Integer
 
         Dim nStages1 As Integer
@@ -248,14 +248,14 @@ Partial Module MOD_DesignSection
 
     End Sub
 
-    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS() As Surcharge, ByRef MyST() As Stage, ByRef MySTR() As Stage, ByRef DS As DesignSection)
+    Public Sub Remove_BAD_SurfaceSurcharges(ByRef MyS() As MOD_Surcharges.Surcharge, ByRef MyST() As MOD_StageClass.Stage, ByRef MySTR() As MOD_StageClass.Stage, ByRef DS As DesignSection)
 
     End Sub
     ''' <summary>
     ''' Sets stages N1 to N2 inclusive. An index outside Q is skipped silently instead of raising an
     ''' error.
     ''' </summary>
-    Public Sub ActivateSurcharge(ByRef MyS As Surcharge, ByVal MyVal As Boolean, ByVal N1 As Integer, ByVal N2 As Integer)
+    Public Sub ActivateSurcharge(ByRef MyS As MOD_Surcharges.Surcharge, ByVal MyVal As Boolean, ByVal N1 As Integer, ByVal N2 As Integer)
         Dim k As Integer
         For k = N1 To N2
             Try
@@ -269,7 +269,7 @@ Partial Module MOD_DesignSection
     Public Sub SetDefaultLineLoads(ByRef DS As DesignSection)
 
     End Sub
-    Public Sub RedimMyLineLoads(ByRef L As List(Of LineLoad), ByRef nSTages1 As Integer)
+    Public Sub RedimMyLineLoads(ByRef L As List(Of LineLoads.LineLoad), ByRef nSTages1 As Integer)
         For Each MyLL As LineLoad In L
             MyLL.RedimStages(nSTages1)
         Next
@@ -279,7 +279,7 @@ Partial Module MOD_DesignSection
     ''' Sets the load's elevation in each stage to the ground surface under its X. Loads that are
     ''' not surface loads keep their Z.
     ''' </summary>
-    Public Sub AdjustSurfaceLineLoad(ByRef MyL As LineLoad, ByVal MyST() As Stage, ByRef DS As DesignSection)
+    Public Sub AdjustSurfaceLineLoad(ByRef MyL As LineLoads.LineLoad, ByVal MyST() As MOD_StageClass.Stage, ByRef DS As DesignSection)
         Dim JS, nStages1 As Integer
 
         nStages1 = MyST.GetUpperBound(0)
@@ -293,7 +293,7 @@ Partial Module MOD_DesignSection
     ''' <summary>
     ''' Sets stages N1 to N2 inclusive. An index outside IsActive is skipped silently.
     ''' </summary>
-    Public Sub ActivateLineLoad(ByRef MyL As LineLoad, ByVal MyVal As Boolean, ByVal N1 As Integer, ByVal N2 As Integer)
+    Public Sub ActivateLineLoad(ByRef MyL As LineLoads.LineLoad, ByVal MyVal As Boolean, ByVal N1 As Integer, ByVal N2 As Integer)
         Dim k As Integer
         For k = N1 To N2
             Try
@@ -358,7 +358,7 @@ Partial Module MOD_DesignSection
     ''' Preserve keeps the existing per-stage values. Stages added beyond the old size start at
     ''' default values.
     ''' </summary>
-    Public Sub RedimLineLoad(ByRef L As LineLoad, ByRef nSTages1 As Integer)
+    Public Sub RedimLineLoad(ByRef L As LineLoads.LineLoad, ByRef nSTages1 As Integer)
         ReDim Preserve L.IsActive(nSTages1)
         ReDim Preserve L.Z(nSTages1)
         ReDim Preserve L.Px(nSTages1)
@@ -369,7 +369,7 @@ Partial Module MOD_DesignSection
     ''' Removes entry MyN by shifting later entries down one place and then shrinking the array. MyN
     ''' must be from 0 to the upper bound.
     ''' </summary>
-    Public Sub Erase_LineLoad(ByVal MyN As Integer, ByRef MySP() As LineLoad)
+    Public Sub Erase_LineLoad(ByVal MyN As Integer, ByRef MySP() As LineLoads.LineLoad)
         Dim j, i, nL, nStages1 As Integer
 
 
@@ -414,7 +414,7 @@ Partial Module MOD_DesignSection
     ''' Removes surface point MyN by shifting the later points down one place and dropping the last
     ''' slot.
     ''' </summary>
-    Public Sub Erase_SurfacePoint(ByRef MyST As Stage, ByVal MyN As Integer, ByVal IsLeft As Boolean)
+    Public Sub Erase_SurfacePoint(ByRef MyST As MOD_StageClass.Stage, ByVal MyN As Integer, ByVal IsLeft As Boolean)
         Dim i As Integer
         Dim nL As Integer
 
@@ -500,7 +500,7 @@ Partial Module MOD_DesignSection
         Next ik
 
     End Sub
-    Public Sub RedimMySupports(ByRef SP() As Support, ByRef DS As DesignSection)
+    Public Sub RedimMySupports(ByRef SP() As ModMain.Support, ByRef DS As DesignSection)
 
         ' ReDim without Preserve discards all existing supports and leaves exactly one.
         ReDim SP(0)
@@ -559,7 +559,7 @@ Partial Module MOD_DesignSection
     ''' Resizes every per-stage array without Preserve, so all stage settings and results are
     ''' cleared, not kept.
     ''' </summary>
-    Public Sub Redim_Support_Nstages(ByRef S As Support, ByVal nST As Integer, Windex As Integer)
+    Public Sub Redim_Support_Nstages(ByRef S As ModMain.Support, ByVal nST As Integer, Windex As Integer)
         Dim nStages1 As Integer
         Dim ik As Integer
         nStages1 = nST
@@ -612,7 +612,7 @@ Partial Module MOD_DesignSection
     End Sub
 
    
-    Public Sub SetSupportEndFix(ByRef MySP As Support, ByVal State As Boolean, ByVal ResetAll As Boolean, ByVal StartStage As Integer, ByVal EndStage As Integer, ByVal Nst As Integer)
+    Public Sub SetSupportEndFix(ByRef MySP As ModMain.Support, ByVal State As Boolean, ByVal ResetAll As Boolean, ByVal StartStage As Integer, ByVal EndStage As Integer, ByVal Nst As Integer)
         Dim i As Integer
         ' ResetAll clears IsFixedatEnd over the length of IsActive, so IsFixedatEnd must be at
         ' least that long.

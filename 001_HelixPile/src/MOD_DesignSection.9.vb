@@ -477,7 +477,7 @@ Partial Module MOD_DesignSection
     ''' Nstages1 is always 0 here and ST is rebuilt with a single stage, so any stages passed in are
     ''' discarded.
     ''' </summary>
-    Public Sub SetUpDefaultStages(ByRef ST() As Stage, ByRef Nstages1 As Integer, ByRef DS As DesignSection)
+    Public Sub SetUpDefaultStages(ByRef ST() As MOD_StageClass.Stage, ByRef Nstages1 As Integer, ByRef DS As DesignSection)
         Dim i As Integer
         Dim I1 As Integer
         Dim I2 As Integer

@@ -1,5 +1,5 @@
 Module MOD_DetectItems
-    Public Function DetectBorings(ByRef B() As Boring, ByRef GLXY As GraphSetting, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
+    Public Function DetectBorings(ByRef B() As BoringHelpers.Boring, ByRef GLXY As GraphSetting, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
         Dim i As Integer
         Dim retval As Integer = -1
         For i = 1 To (Project3D.Borings.Count - 1)
@@ -12,7 +12,7 @@ Module MOD_DetectItems
         Next
         Return retval
     End Function
-    Public Function DetectSupport(ByRef DS As DesignSection, ByRef GLXY As GraphSetting, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
+    Public Function DetectSupport(ByRef DS As MOD_DesignSection.DesignSection, ByRef GLXY As GraphSetting, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
         Dim retval As Integer = -1
         Dim nMax As Integer = DS.Supports.Count - 1
         ' With no supports, -1 is returned before any scale is read.
@@ -74,7 +74,7 @@ Module MOD_DetectItems
         Next
         Return retval
     End Function
-    Public Function DetectSurcharges(ByRef DS As DesignSection, ByRef MyN As Integer, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
+    Public Function DetectSurcharges(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
         Dim i As Integer
         Dim retval As Integer = -1
         ' Any exception during the scan leaves retval at -1, so a failed test reads as no hit.
@@ -101,7 +101,7 @@ Module MOD_DetectItems
         End Try
         Return retval
     End Function
-    Public Function DetectLineLoads(ByRef DS As DesignSection, ByRef MyN As Integer, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
+    Public Function DetectLineLoads(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
         Dim i As Integer
         Dim retval As Integer = -1
         Try
@@ -115,7 +115,7 @@ Module MOD_DetectItems
         End Try
         Return retval
     End Function
-    Public Function DetectWater(ByRef DS As DesignSection, ByRef MyN As Integer, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
+    Public Function DetectWater(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
         Dim i As Integer
         Dim retval As Integer = -1
         Try
@@ -126,7 +126,7 @@ Module MOD_DetectItems
         End Try
         Return retval
     End Function
-    Public Function DetectSurfaceSurcharge(ByRef MySU As Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As DesignSection) As Boolean
+    Public Function DetectSurfaceSurcharge(ByRef MySU As MOD_Surcharges.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
         Dim imem As Integer
         Dim R As Double
         Dim DistP As Double
@@ -194,7 +194,7 @@ Module MOD_DetectItems
         End If
         Return IsFound
     End Function
-    Public Function DetectSurcharge(ByVal MySU As Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As DesignSection) As Boolean
+    Public Function DetectSurcharge(ByVal MySU As MOD_Surcharges.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
         Dim i As Integer
         Dim R As Double
         Dim dY As Double = 1
@@ -224,7 +224,7 @@ Module MOD_DetectItems
         End If
         Return IsFound
     End Function
-    Public Function DetectWallSurcharge(ByVal MySU As Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As DesignSection) As Boolean
+    Public Function DetectWallSurcharge(ByVal MySU As MOD_Surcharges.Surcharge, ByVal MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
         Dim dY As Double = 1
         If DS.MyInfo.UnitSystem = 2 Then dY = 0.3
         Dim IsFound As Boolean = False
@@ -250,7 +250,7 @@ Module MOD_DetectItems
         End If
         Return IsFound
     End Function
-    Public Function DetectLineLoad(ByVal MyL As LineLoad, ByRef MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As DesignSection) As Boolean
+    Public Function DetectLineLoad(ByVal MyL As LineLoads.LineLoad, ByRef MyStage As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
         ' The 6-pixel box is turned into drawing units. The Max with 1 caps it at 6 units when
         ' zoomed out below one pixel per unit. At scales 12 and 20 the box is ±0.5.
         Dim DY As Double = 6 / Math.Max(Math.Min(DS.GlobalXY.ScaleY, DS.GlobalXY.ScaleX), 1)
@@ -265,7 +265,7 @@ Module MOD_DetectItems
         End If
         Return IsFound
     End Function
-    Public Function DetectStagePointL(ByVal MyST As Stage, ByVal X As Double, ByVal Y As Double, ByRef DS As DesignSection) As Integer
+    Public Function DetectStagePointL(ByVal MyST As MOD_StageClass.Stage, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Integer
         Dim dY As Double = 1
         dY = 6 / Math.Max(Math.Min(DS.GlobalXY.ScaleY, DS.GlobalXY.ScaleX), 1)
         Dim IsFound As Integer = -1
@@ -281,7 +281,7 @@ Module MOD_DetectItems
         Next
         Return IsFound
     End Function
-    Public Function DetectGroundWater(ByVal MyW As GroundWaterStageData, ByVal MyN As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As DesignSection) As Boolean
+    Public Function DetectGroundWater(ByVal MyW As GroundWaterStageData, ByVal MyN As Integer, ByVal X As Double, ByVal Y As Double, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
         Dim dY As Double = 1
         dY = 6 / Math.Max(Math.Min(DS.GlobalXY.ScaleY, DS.GlobalXY.ScaleX), 1)
         Dim IsFound As Boolean = False
@@ -303,7 +303,7 @@ Module MOD_DetectItems
         Return IsFound
     End Function
     Sub Handle_ItemContextCommand(ByVal ItemType As Integer, ByVal ItemIndex As Integer, ByRef CommandType As Integer, _
-                                      ByRef MyN As Integer, ByRef nStageMax As Integer, ByRef DS As DesignSection)
+                                      ByRef MyN As Integer, ByRef nStageMax As Integer, ByRef DS As MOD_DesignSection.DesignSection)
         Try
             If CommandType <> CONS_RightClickCommand.Edit Then
                 Select Case ItemType

@@ -134,7 +134,7 @@ Module MOD_DownDrag
         ''' trapezoid average of friction times perimeter. With tf 2 and 4 and PER 1.5 at both ends,
         ''' PdownDrag = 0.5*(3+6) = 4.5.
         ''' </summary>
-        Public Shared Sub PassDownDragFromShaftResistance(ByRef STRP As StressPoint)
+        Public Shared Sub PassDownDragFromShaftResistance(ByRef STRP As MOD_HelicalPileResults.StressPoint)
             Dim MyN As Integer = STRP.tf_shaft.GetUpperBound(0)
             Dim Lz(MyN) As Double
             For i As Integer = 0 To MyN
@@ -158,7 +158,7 @@ Module MOD_DownDrag
         ''' Returns an empty group when downdrag is ignored, or when no point lies at or below
         ''' DA.EL. In those cases iNeutralZone is left unchanged.
         ''' </summary>
-        Public Shared Function GenerateDownDragLoads(ByRef DA As DownDragAnalysisSettings, ByRef STRP As StressPoint, ByVal OptAdjustShaftSprings As Boolean, ByRef iNeutralZone As Integer, ByRef HRES As HelicalPileResults, ByRef MyN As Integer, ByRef PA As PileAnalysisCalculator, ByRef DS As DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyAxLoads As LoadGroup, ByRef MyTrapLoads As TrapLoadGroup, ByRef tempUserCode As General_SoilCode, ByRef P3 As Project3D_Deep) As TrapLoadGroup
+        Public Shared Function GenerateDownDragLoads(ByRef DA As DownDragAnalysisSettings, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal OptAdjustShaftSprings As Boolean, ByRef iNeutralZone As Integer, ByRef HRES As HelicalPileResults, ByRef MyN As Integer, ByRef PA As PileAnalysisCalculator, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyAxLoads As LoadGroup, ByRef MyTrapLoads As TrapLoadGroup, ByRef tempUserCode As General_SoilCode, ByRef P3 As Project3D_Deep) As TrapLoadGroup
             Dim TrapLoadsDD As New TrapLoadGroup
             Dim L_UseStartDownDrag As Double
             Dim iNeutral As Integer = -1
@@ -215,7 +215,7 @@ Module MOD_DownDrag
         ''' almost no axial force while the downdrag there is applied as loads. Point 0 is not
         ''' scaled.
         ''' </summary>
-        Public Shared Sub AdjustShaftSpringsForDownDrag(ByRef STRP As StressPoint, ByRef iNeutralZone As Integer)
+        Public Shared Sub AdjustShaftSpringsForDownDrag(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iNeutralZone As Integer)
             If iNeutralZone > 0 Then
                 Dim AX_reduction As Double = 0.00000000001
                 For i As Integer = 1 To iNeutralZone
@@ -228,7 +228,7 @@ Module MOD_DownDrag
         ''' <summary>
         ''' A Nothing list yields an empty group rather than Nothing.
         ''' </summary>
-        Public Shared Function GenerateTrapezoidalLoadGroupForDownDrag(ByRef STRP As StressPoint, ByRef Lneutral As Double) As TrapLoadGroup
+        Public Shared Function GenerateTrapezoidalLoadGroupForDownDrag(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef Lneutral As Double) As TrapLoadGroup
             Dim TRPGrDD As New TrapLoadGroup
             Dim MyTrapLoadList As New List(Of BasicLoadTrap)
             MyTrapLoadList = GenerateTrapezoidalLoadListForDownDrag(STRP, Lneutral)
@@ -243,7 +243,7 @@ Module MOD_DownDrag
         ''' Lz is the straight-line distance of each point from point 0. For example, points (0,0,0)
         ''' and (3,0,-4) are 5 apart.
         ''' </summary>
-        Public Shared Function GenerateTrapezoidalLoadListForDownDrag(ByRef STRP As StressPoint, ByRef Lneutral As Double) As List(Of BasicLoadTrap)
+        Public Shared Function GenerateTrapezoidalLoadListForDownDrag(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef Lneutral As Double) As List(Of BasicLoadTrap)
             Dim MYN As Integer = STRP.tf_shaft.GetUpperBound(0)
             Dim Lz(MYN) As Double
             For i As Integer = 0 To MYN
@@ -284,7 +284,7 @@ Module MOD_DownDrag
         ''' with the axial force at the tip. Returns the point index, or -1 if the tip curve lookup
         ''' fails or no match is found within the iteration limit.
         ''' </summary>
-        Public Shared Function UnifiedMethod(ByRef HRES As HelicalPileResults, ByRef MyN As Integer, ByRef Depth0 As Double, ByRef PA As PileAnalysisCalculator, ByRef DS As DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyAxLoads As LoadGroup, ByRef MyTrapLoads As TrapLoadGroup, ByRef tempUserCode As General_SoilCode, ByRef P3 As Project3D_Deep) As Integer
+        Public Shared Function UnifiedMethod(ByRef HRES As HelicalPileResults, ByRef MyN As Integer, ByRef Depth0 As Double, ByRef PA As PileAnalysisCalculator, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyAxLoads As LoadGroup, ByRef MyTrapLoads As TrapLoadGroup, ByRef tempUserCode As General_SoilCode, ByRef P3 As Project3D_Deep) As Integer
             Dim firstTryDepth As Double = Depth0
             ' The first trial depth is never shallower than SP.Lfree + 1.
             firstTryDepth = Math.Max(firstTryDepth, SP.Lfree + 1) ' lfree is measured upwards, so below pulez30 no st pt should exist 
@@ -402,7 +402,7 @@ Module MOD_DownDrag
         ''' Returns the first index from 1 whose distance from point 0 reaches MyDepth, or -1 if the
         ''' pile is shorter.
         ''' </summary>
-        Shared Function FindIatDepth(ByRef STRP As StressPoint, ByRef MyDepth As Double) As Integer
+        Shared Function FindIatDepth(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyDepth As Double) As Integer
             Dim MYN As Integer = STRP.Z.GetUpperBound(0)
 
             For i As Integer = 1 To MYN
@@ -413,7 +413,7 @@ Module MOD_DownDrag
             Return -1
         End Function
 
-        Public Shared Sub SetGlobalSettlement(ByRef DA As DownDragAnalysisSettings, ByRef STRP As StressPoint)
+        Public Shared Sub SetGlobalSettlement(ByRef DA As DownDragAnalysisSettings, ByRef STRP As MOD_HelicalPileResults.StressPoint)
 
             ' Only the user-defined approach changes dz_soil. The calculated approach leaves it as
             ' it is.
@@ -423,7 +423,7 @@ Module MOD_DownDrag
             End Select
 
         End Sub
-        Public Shared Sub SetGlobalSettlementUser(ByRef DA As DownDragAnalysisSettings, ByRef STRP As StressPoint)
+        Public Shared Sub SetGlobalSettlementUser(ByRef DA As DownDragAnalysisSettings, ByRef STRP As MOD_HelicalPileResults.StressPoint)
             If DA.DP IsNot Nothing Then
 
                 ' At least two points are needed to interpolate.

@@ -12,7 +12,7 @@ Module MOD_Draw2DPlan
         Dim IsVAR() As Boolean
         Dim IsOpen As Boolean
     End Structure
-    Public NODES() As NODE
+    Public NODES() As NodeTools.NODE
     Public NODES_VAR() As NODE_VAR
     Public Perimeters3D() As Perimeter3D
     Public Frame3DisCalculated As Boolean
@@ -21,7 +21,7 @@ Module MOD_Draw2DPlan
     Public D3_ShowAllLevels As Boolean = False
     Public D3_ShowBlackWhite As Boolean = False
 
-    Public Sub DrawPlan(ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef MyN As Integer, ByRef F As List(Of Footing), ByRef ST As Stage, ByRef GWT As GroundWaterStageData, ByRef MySP() As Support, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByRef SCL As Double, ByRef MyI As ProjectInformation, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef DS As DesignSection, ByRef OptDrawBlackWhite As Boolean, ByVal OptDrawMesh As Boolean, ByRef MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
+    Public Sub DrawPlan(ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef MyN As Integer, ByRef F As List(Of MOD_Footings.Footing), ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWaterStageData, ByRef MySP() As ModMain.Support, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByRef SCL As Double, ByRef MyI As ProjectInformation, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptDrawBlackWhite As Boolean, ByVal OptDrawMesh As Boolean, ByRef MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
         Dim myXP As Double, myYP As Double
         Dim myColor As Color = Color.Empty
         Call Plan_Scales(MyG, Xc, Yc, SCLP, MyWidth, MyHeight)
@@ -378,7 +378,7 @@ Module MOD_Draw2DPlan
     ''' test throws stays unselected. ChangeHasOccured is only ever set to True here, so the caller
     ''' must reset it.
     ''' </summary>
-    Public Function DetectNodes3D(ByRef STR() As NODE, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Array
+    Public Function DetectNodes3D(ByRef STR() As NodeTools.NODE, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Array
         Dim N As Integer
         Dim J As Integer
         Dim SELARR() As Integer
@@ -421,7 +421,7 @@ Module MOD_Draw2DPlan
     ''' for nothing. An exception, such as DS.Footings being Nothing, just leaves the earlier result
     ''' in place.
     ''' </summary>
-    Public Sub DetectPlan_MouseDown(ByRef MyN As Integer, ByRef X As Double, ByRef Y As Double, ByRef myI As ProjectInformation, ByRef SEL_T As Integer, ByRef SEL_N As Integer, ByRef SEL_i As Integer, ByRef SEL_j As Integer, ByVal LaunchDialogs As Boolean, ByVal nSectionCur1 As Integer, ByRef DS As DesignSection, ByRef MouseCur As Point)
+    Public Sub DetectPlan_MouseDown(ByRef MyN As Integer, ByRef X As Double, ByRef Y As Double, ByRef myI As ProjectInformation, ByRef SEL_T As Integer, ByRef SEL_N As Integer, ByRef SEL_i As Integer, ByRef SEL_j As Integer, ByVal LaunchDialogs As Boolean, ByVal nSectionCur1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MouseCur As Point)
 
         SEL_T = -1
         Dim J As Integer, I As Integer
@@ -462,7 +462,7 @@ Module MOD_Draw2DPlan
     ''' Builds a 30 x 30 square from (X0, Y0), visiting its corners in the order up, right, down.
     ''' Nodes 2 and 3 copy coordinates from nodes 1 and 2, so the block order matters.
     ''' </summary>
-    Public Sub SetDefault_NODES(ByRef NN() As NODE, ByRef X0 As Double, ByRef Y0 As Double, ByVal Z0 As Double)
+    Public Sub SetDefault_NODES(ByRef NN() As NodeTools.NODE, ByRef X0 As Double, ByRef Y0 As Double, ByVal Z0 As Double)
 
         ReDim NN(3)
         With NN(0)
@@ -554,7 +554,7 @@ Module MOD_Draw2DPlan
         Next
 
     End Sub
-    Public Sub SetDefault_PER(ByRef P As Perimeter3D, ByRef NN() As NODE)
+    Public Sub SetDefault_PER(ByRef P As Perimeter3D, ByRef NN() As NodeTools.NODE)
         Dim I As Integer
         Dim nxy As Integer = NN.GetUpperBound(0)
         ReDim P.IsVAR(nxy), P.N1(nxy), P.OFF(nxy)
@@ -566,10 +566,10 @@ Module MOD_Draw2DPlan
         Next
 
     End Sub
-    Public Function Lnodes3D(ByRef N1 As NODE, ByRef N2 As NODE) As Double
+    Public Function Lnodes3D(ByRef N1 As NodeTools.NODE, ByRef N2 As NodeTools.NODE) As Double
         Return Math.Sqrt((N2.X - N1.X) ^ 2 + (N2.Y - N1.Y) ^ 2 + (N2.Z - N1.Z) ^ 2)
     End Function
-    Public Sub Draw_ProjectPlan(ByRef g As Graphics, ByVal MyN As Integer, ByRef DS As DesignSection, ByRef F As List(Of Footing), ByRef MyI As ProjectInformation, ByRef MyG As GraphSetting, ByRef MyHeight As Integer, ByRef MyWidth As Integer, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByVal ShowLoads As Boolean, ByVal ShowName As Boolean, ByRef MyCurrentLevel As Integer, ByRef OptShowAll As Boolean, ByRef MyDrawResults() As Boolean, ByRef OptDrawBlackWhite As Boolean, ByRef OptShowStrutNames As Boolean, ByRef OptShowSections As Boolean, ByRef OptDrawMesh As Boolean, ByVal MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
+    Public Sub Draw_ProjectPlan(ByRef g As Graphics, ByVal MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef F As List(Of MOD_Footings.Footing), ByRef MyI As ProjectInformation, ByRef MyG As GraphSetting, ByRef MyHeight As Integer, ByRef MyWidth As Integer, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByVal ShowLoads As Boolean, ByVal ShowName As Boolean, ByRef MyCurrentLevel As Integer, ByRef OptShowAll As Boolean, ByRef MyDrawResults() As Boolean, ByRef OptDrawBlackWhite As Boolean, ByRef OptShowStrutNames As Boolean, ByRef OptShowSections As Boolean, ByRef OptDrawMesh As Boolean, ByVal MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
         Dim MyFontNodes As New Font("Verdana", 7)
         Dim MyFont As New Font("Verdana", 9)
         Dim MyFontL As New Font("Verdana", 11)
@@ -596,14 +596,14 @@ Module MOD_Draw2DPlan
         End Try
 
     End Sub
-    Public Sub DrawNodes3D(ByRef N() As NODE, ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer)
+    Public Sub DrawNodes3D(ByRef N() As NodeTools.NODE, ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer)
         If N Is Nothing Then Exit Sub
         Dim I As Integer
         For I = 0 To N.GetUpperBound(0)
             DrawNode3D(N(I), g, MyG, MyXo, MyYo)
         Next
     End Sub
-    Public Sub DrawNode3D(ByRef N As NODE, ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer)
+    Public Sub DrawNode3D(ByRef N As NodeTools.NODE, ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer)
 
         Dim XPc As Integer
         Dim YPc As Integer
@@ -625,7 +625,7 @@ Module MOD_Draw2DPlan
         g.DrawString(MyText, MyFontMedium, Brushes.Black, XPc, YPc)
 
     End Sub
-    Public Sub DrawPlan_Beam(ByRef g As Graphics, ByRef MyBM As SteelBeam, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByRef SCLP As Double, ByRef SCL As Double, ByRef NN1 As NODE, ByRef NN2 As NODE, ByRef BETA As Double, ByRef C_Off As Double, ByRef AutoC_off As Boolean, ByRef THETA1 As Double, ByRef THETA2 As Double, ByRef GRPD As Drawing2D.GraphicsPath, ByRef MyFillBrush As Brush)
+    Public Sub DrawPlan_Beam(ByRef g As Graphics, ByRef MyBM As SteelBeam, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByRef SCLP As Double, ByRef SCL As Double, ByRef NN1 As NodeTools.NODE, ByRef NN2 As NodeTools.NODE, ByRef BETA As Double, ByRef C_Off As Double, ByRef AutoC_off As Boolean, ByRef THETA1 As Double, ByRef THETA2 As Double, ByRef GRPD As Drawing2D.GraphicsPath, ByRef MyFillBrush As Brush)
 
         Dim MyPenREF As New Pen(Color.DimGray)
         Dim I As Integer, XPI1 As Integer, YPI1 As Integer, XPI2 As Integer, YPI2 As Integer
@@ -756,7 +756,7 @@ Module MOD_Draw2DPlan
         GRPD.AddPath(GRP, False)
 
     End Sub
-    Public Sub DrawPlan_ConcreteBeam(ByRef g As Graphics, ByRef MyBM As ConcreteSection, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByRef SCLP As Double, ByRef SCL As Double, ByRef NN1 As NODE, ByRef NN2 As NODE, ByRef BETA As Double, ByRef C_off As Double, ByRef AutoC_Off As Boolean, ByRef THETA1 As Double, ByRef THETA2 As Double, ByRef MyGRP As Drawing2D.GraphicsPath, ByRef MyBR As Brush)
+    Public Sub DrawPlan_ConcreteBeam(ByRef g As Graphics, ByRef MyBM As ConcreteSection, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByRef SCLP As Double, ByRef SCL As Double, ByRef NN1 As NodeTools.NODE, ByRef NN2 As NodeTools.NODE, ByRef BETA As Double, ByRef C_off As Double, ByRef AutoC_Off As Boolean, ByRef THETA1 As Double, ByRef THETA2 As Double, ByRef MyGRP As Drawing2D.GraphicsPath, ByRef MyBR As Brush)
 
         Dim MyPenREF As New Pen(Color.DimGray)
         Dim I As Integer, XPI1 As Integer, YPI1 As Integer, XPI2 As Integer, YPI2 As Integer
@@ -851,7 +851,7 @@ Module MOD_Draw2DPlan
         MyGRP.AddPath(GRP, False)
 
     End Sub
-    Public Sub DrawPlan_PerimeterSurface(ByRef g As Graphics, ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef MyColor As Color, ByRef MyOffset As Double)
+    Public Sub DrawPlan_PerimeterSurface(ByRef g As Graphics, ByRef PER As Perimeter3D, ByRef NN() As NodeTools.NODE, ByRef NV() As NODE_VAR, ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef MyColor As Color, ByRef MyOffset As Double)
         Dim N As Integer
         N = PER.N1.GetUpperBound(0)
         Dim MyGRP As New Drawing2D.GraphicsPath
@@ -870,7 +870,7 @@ Module MOD_Draw2DPlan
     ''' GRP is always replaced by a new path, and the closing edge is added even for open
     ''' perimeters. On error, the path keeps only the edges built so far.
     ''' </summary>
-    Public Sub Perimeter3D_GenerateGraphicsPath(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef GRP As Drawing2D.GraphicsPath, ByRef MyOffset As Double)
+    Public Sub Perimeter3D_GenerateGraphicsPath(ByRef PER As Perimeter3D, ByRef NN() As NodeTools.NODE, ByRef NV() As NODE_VAR, ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef GRP As Drawing2D.GraphicsPath, ByRef MyOffset As Double)
         Dim i As Integer
         Dim nxy As Integer = PER.N1.GetUpperBound(0)
         Dim XP(nxy) As Double
@@ -914,7 +914,7 @@ Module MOD_Draw2DPlan
     ''' Adds the closing edge only for closed perimeters. For example, a 30 x 30 square gives 120
     ''' when closed and 90 when open. On error, the sum reached so far is returned.
     ''' </summary>
-    Public Function Perimeter3D_ReturnLength(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef MyOffset As Double) As Double
+    Public Function Perimeter3D_ReturnLength(ByRef PER As Perimeter3D, ByRef NN() As NodeTools.NODE, ByRef NV() As NODE_VAR, ByRef MyOffset As Double) As Double
         Dim I As Integer, N As Integer = PER.N1.GetUpperBound(0), MyL As Double
         Dim XP(N) As Double
         Dim YP(N) As Double
@@ -943,7 +943,7 @@ Module MOD_Draw2DPlan
         Return MyL
 
     End Function
-    Public Function Perimeter3D_IsClockWise(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR) As Boolean
+    Public Function Perimeter3D_IsClockWise(ByRef PER As Perimeter3D, ByRef NN() As NodeTools.NODE, ByRef NV() As NODE_VAR) As Boolean
         Dim N As Integer
         Dim i As Integer, X As Double, Y As Double, Xplus1 As Double, Yplus1 As Double
         Dim myA As Double
@@ -999,7 +999,7 @@ Module MOD_Draw2DPlan
     ''' perimeter gets an extra point repeating the first, so the arrays hold N+2 entries. Any error
     ''' leaves the arrays as filled so far.
     ''' </summary>
-    Public Sub PassPerimeter3D_ToPoints(ByRef MyN As Integer, ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef XP() As Double, ByRef YP() As Double, ByRef ZP() As Double)
+    Public Sub PassPerimeter3D_ToPoints(ByRef MyN As Integer, ByRef PER As Perimeter3D, ByRef NN() As NodeTools.NODE, ByRef NV() As NODE_VAR, ByRef XP() As Double, ByRef YP() As Double, ByRef ZP() As Double)
         On Error GoTo L0
         Dim I As Integer, N As Integer = PER.N1.GetUpperBound(0)
         Dim N2 As Integer
@@ -1123,13 +1123,13 @@ L0:
     ''' Coordinates are scaled by U.L and then optionally rounded to U.rL decimals. N is ByRef, so
     ''' the caller's node is changed.
     ''' </summary>
-    Public Sub Node_ModifyUnits(ByRef N As NODE, ByRef U As UnitConversion, ByRef DoRound As Boolean)
+    Public Sub Node_ModifyUnits(ByRef N As NodeTools.NODE, ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
         N.X *= U.L : N.Y *= U.L : N.Z *= U.L
         If DoRound Then
             N.X = Math.Round(N.X, U.rL) : N.Y = Math.Round(N.Y, U.rL) : N.Z = Math.Round(N.Z, U.rL)
         End If
     End Sub
-    Public Sub NodeVAR_ModifyUnits(ByRef N As NODE_VAR, ByRef U As UnitConversion, ByRef DoRound As Boolean)
+    Public Sub NodeVAR_ModifyUnits(ByRef N As NODE_VAR, ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
         Dim I As Integer
         N.X *= U.L : N.Y *= U.L
         If N.Z IsNot Nothing Then
@@ -1192,7 +1192,7 @@ L0:
     ''' Perimeters with no nodes, or with fewer than three, count every point as inside. The polygon
     ''' is closed by repeating the first node.
     ''' </summary>
-    Public Function PointIsWithinPerimeter(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef X As Double, ByRef Y As Double) As Boolean
+    Public Function PointIsWithinPerimeter(ByRef PER As Perimeter3D, ByRef NN() As NodeTools.NODE, ByRef NV() As NODE_VAR, ByRef X As Double, ByRef Y As Double) As Boolean
         Dim N As Integer
         Dim i As Integer
 

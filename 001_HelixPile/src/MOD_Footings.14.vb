@@ -104,7 +104,7 @@ Partial Module MOD_Footings
             ' example, Z=0 and L=10 give -10 at 90 degrees and about -8.66 at 60 degrees.
             Return MyPile.Z - L * Math.Sin(RAD(MyPile.MyPile.Angle))
         End Function
-        Public Sub modifyunits(ByRef Utemp As UnitConversion, ByRef DoRound As Boolean, ByRef DS As DesignSection)
+        Public Sub modifyunits(ByRef Utemp As ModMain.UnitConversion, ByRef DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
             With Utemp
                 Me.localX *= .L
                 Me.localY *= .L
@@ -161,8 +161,8 @@ Partial Module MOD_Footings
     End Class
 
     Public Class PerimeterWall
-        Public N1 As New NODE
-        Public N2 As New NODE
+        Public N1 As New NodeTools.NODE
+        Public N2 As New NodeTools.NODE
         Public RES As New List(Of WallResults)
         Public Function GetAngle() As Double
             Return FindAnglefromX(N1, N2)

@@ -425,7 +425,7 @@ Partial Module MOD_Footings
         ''' without Preserve drops all existing per-stage loads and spring restraints, so this is
         ''' only for a new footing.
         ''' </summary>
-        Public Sub SetDefault(ByVal Xpos As Double, ByVal Zpos As Double, ByRef nF As Integer, ByVal n1 As Integer, ByRef ST() As Stage, ByVal nU As Integer, ByVal nST_MAX As Integer)
+        Public Sub SetDefault(ByVal Xpos As Double, ByVal Zpos As Double, ByRef nF As Integer, ByVal n1 As Integer, ByRef ST() As MOD_StageClass.Stage, ByVal nU As Integer, ByVal nST_MAX As Integer)
             Dim I As Integer
 
             Dim NST As Integer = ST.Count - 1

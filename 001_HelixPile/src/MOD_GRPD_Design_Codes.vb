@@ -31,7 +31,7 @@ Module MOD_GRPD_Design_Codes
         Public Shared Function Return_Vf_LRFD_DET(ByRef M As GFRP_Material, ByRef PHI_MAT As Double,
                                                   ByRef SEC As ConcreteSection, ByRef MyI As ProjectInformation, ByVal OptLookAtBot As Boolean,
                                                   ByRef myxml As MyXML_Result, ByRef dv As Double, ByRef Av As Double,
-                                                  ByRef Rv As Rebar, ByRef sv As Double) As Double
+                                                  ByRef Rv As MOD_Concrete.Rebar, ByRef sv As Double) As Double
 
 
             Dim rbent As Double = 3.0# * Rv.D
@@ -100,7 +100,7 @@ Module MOD_GRPD_Design_Codes
         ''' but scales Fy by the Ce passed in instead of PHI_MAT. Keep both in step when either rule
         ''' changes.
         ''' </summary>
-        Public Shared Function Return_ffv(ByRef M As GFRP_Material, ByRef Av As Double, ByRef Rv As Rebar, ByRef dv As Double, ByRef sv As Double,
+        Public Shared Function Return_ffv(ByRef M As GFRP_Material, ByRef Av As Double, ByRef Rv As MOD_Concrete.Rebar, ByRef dv As Double, ByRef sv As Double,
                                           ByRef myxml As MyXML_Result, ByRef Ce As Double, ByRef SEC As ConcreteSection, ByRef MyI As ProjectInformation) As Double
 
             'ffv = (0.05 r.bent/Db + 0.3) f
@@ -281,7 +281,7 @@ Module MOD_GRPD_Design_Codes
         ' minimum temperature and shringage mesh
         ' Pavement design per 9.7.3.16.1-1
 
-        Public Shared Function MinShringageReinf(ByRef M As GFRP_Material, ByRef Rs As Rebar, ByRef IsInGround As Boolean, ByRef MyI As ProjectInformation) As Double
+        Public Shared Function MinShringageReinf(ByRef M As GFRP_Material, ByRef Rs As MOD_Concrete.Rebar, ByRef IsInGround As Boolean, ByRef MyI As ProjectInformation) As Double
             ' Page 9-152
             ' Rs=min[max[3132/(E*Fy), 0.0014], 0.0036]
 

@@ -187,7 +187,7 @@ Partial Module MOD_Helical
         End Sub
 
 
-        Public Sub DrawDistribution(ByRef g As Graphics, MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByRef MyFont As Font, ByRef SCLdraw As Double, TranLevel As Integer, ByRef STRP As StressPoint)
+        Public Sub DrawDistribution(ByRef g As Graphics, MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByRef MyFont As Font, ByRef SCLdraw As Double, TranLevel As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint)
 
             Dim i As Integer
 
@@ -601,7 +601,7 @@ Partial Module MOD_Helical
         ''' PY stays Nothing when there are no lateral DX values; otherwise it gets the same upper
         ''' bound as DX.
         ''' </summary>
-        Public Sub Redim_LateralStageResults(ByRef LYres As LateralPileStagePYresults, ByRef ST As Stage)
+        Public Sub Redim_LateralStageResults(ByRef LYres As LateralPileStagePYresults, ByRef ST As MOD_StageClass.Stage)
             'depends on Type (Seizm o Static)
             LYres.PY = Nothing
 

@@ -55,7 +55,7 @@ Partial Module MOD_Helical
             End If
         End Function
 
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
             S *= U.L
             Dh *= U.Dx
 
@@ -450,7 +450,7 @@ Partial Module MOD_Helical
         Import_Magnum(H, ut)
     End Sub
 
-    Public Sub CheckAllHelicalPileIndexes(ByRef DS() As DesignSection)
+    Public Sub CheckAllHelicalPileIndexes(ByRef DS() As MOD_DesignSection.DesignSection)
         Dim i As Integer
         Dim j As Integer
         Dim myH As Integer = HelicalAnchors.GetUpperBound(0)

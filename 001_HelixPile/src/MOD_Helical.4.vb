@@ -240,7 +240,7 @@ L0:
         Public DetailedSection As New ConcreteDetailedSection
         Public DetailedSectionYY As New ConcreteDetailedSection
         Public HasFins As Boolean
-        Public MyFin As New PileFinArrangement
+        Public MyFin As New MOD_PileFins.PileFinArrangement
         Public Sub New()
             Name = "Helical"
             MAN = " "
@@ -409,7 +409,7 @@ L0:
         ''' Multiplies every value by its factor, so calling it twice converts twice. ExternalPipe
         ''' and every MyPlates entry are used without a Nothing check.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
             Dp *= U.Dx
             Tp *= U.Dx
             A *= U.A
@@ -500,7 +500,7 @@ L0:
         ''' Collects the pile indices of helical supports across all sections. Duplicates and -1
         ''' entries are removed only when at least one is found.
         ''' </summary>
-        Public Function UsedHelicals(ByRef DS() As DesignSection, ByRef Iused() As Integer) As Boolean
+        Public Function UsedHelicals(ByRef DS() As MOD_DesignSection.DesignSection, ByRef Iused() As Integer) As Boolean
             Dim N As Integer = DS.GetUpperBound(0)
             Dim k As Integer
             Dim IsFound As Boolean
@@ -526,7 +526,7 @@ L0:
         ''' Appends to the existing Iused contents rather than replacing them. Only piles of Type 0
         ''' that report IsHelical are added.
         ''' </summary>
-        Public Function UsedHelicals(ByRef DS As DesignSection, ByRef Iused() As Integer) As Boolean
+        Public Function UsedHelicals(ByRef DS As MOD_DesignSection.DesignSection, ByRef Iused() As Integer) As Boolean
             Dim C1 As Integer
             Dim IsFound As Boolean
             ' Returning 0 yields False when the section has no supports.

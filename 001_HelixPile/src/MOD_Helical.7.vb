@@ -29,7 +29,7 @@ Partial Module MOD_Helical
         Public LrcONLY As Double = 0
         Public MyTipPlate As New HelicPlatePositioned
         Public PileTipPlugCondition As Integer = 0
-        Public MyFins As List(Of PileFinArrangement) = New List(Of PileFinArrangement)
+        Public MyFins As List(Of MOD_PileFins.PileFinArrangement) = New List(Of PileFinArrangement)
         Public BottomCleanOutMethod As Integer = 0
         Public ConcretePlacementMethod As Integer = 0
         Public ConstructionCodeMethod As Integer = 0

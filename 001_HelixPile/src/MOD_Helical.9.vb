@@ -3,7 +3,7 @@ Partial Module MOD_Helical
 
     Partial Public Class Helical_Pile
 
-        Public Sub ModifyUnits(ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As DesignSection)
+        Public Sub ModifyUnits(ByVal U As ModMain.UnitConversion, ByVal DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
 
             ' Values are scaled in place, so each further call with the same factors multiplies
             ' them again.

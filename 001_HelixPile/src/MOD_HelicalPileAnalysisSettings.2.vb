@@ -708,7 +708,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         ''' run exactly once per change of units. For example, a U.L of 0.5 turns DeltaDepth 1.0
         ''' into 0.5, and a second call would give 0.25.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
 
             ' TorqueRating is scaled by U.M. Stress limits use U.S, depths use U.L, and the
             ' settlement displacement uses U.Dx, matching the factor types used in the

@@ -13,7 +13,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         ''' is not a service case. Also true when the stage uses multiple codes and the temporary
         ''' user code, case 0, meets the same test.
         ''' </summary>
-        Public Function UsesEC7pileRfactors(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef PILE_TYPE As Integer,
+        Public Function UsesEC7pileRfactors(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef PILE_TYPE As Integer,
                                         ByRef HA As Helical_Analysis_Settings) As Boolean
 
             UsesEC7pileRfactors = False
@@ -41,7 +41,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
         End Function
 
-        Sub Set_FS_Shaft(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef PILE_TYPE As Integer,
+        Sub Set_FS_Shaft(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef PILE_TYPE As Integer,
                                        ByRef HA As Helical_Analysis_Settings, ByRef s(,) As String, ByRef i As Integer)
             Dim Rcomb As Integer
             Dim fsHV As Double
@@ -352,7 +352,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         ''' A non-negative OverrideRiskMethod replaces the rating's own method. The default -1 keeps
         ''' r.RiskMethod.
         ''' </summary>
-        Function Return_PHI_g_ULT(ByRef r As PileRiskRating, Optional ByVal OverrideRiskMethod As Integer = -1) As Double
+        Function Return_PHI_g_ULT(ByRef r As MOD_RiskRatingClass.PileRiskRating, Optional ByVal OverrideRiskMethod As Integer = -1) As Double
             Dim riskM As Integer = r.RiskMethod
             If OverrideRiskMethod >= 0 Then
                 riskM = OverrideRiskMethod
@@ -555,7 +555,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         ''' happens only after scaling, to the matching decimals. Arrays that are Nothing are
         ''' skipped.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
 
             If DX IsNot Nothing Then
                 For i As Integer = 0 To DX.GetUpperBound(0)

@@ -175,7 +175,7 @@ Partial Module MOD_Helical
         ''' of length. With U.L = 2, a factor of 10 becomes 5. Rounding uses U.rDx and U.rL as the
         ''' decimal places.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
             If DIAM Is Nothing Then
                 Exit Sub
             End If
@@ -422,7 +422,7 @@ Partial Module MOD_Helical
                 End Select
             Next C
         End Sub
-        Public Sub ModifyUnits(ByRef Utemp As UnitConversion, DoRound As Boolean, ByRef MyUnits As Integer)
+        Public Sub ModifyUnits(ByRef Utemp As ModMain.UnitConversion, DoRound As Boolean, ByRef MyUnits As Integer)
             ' MyU is set to the target system, so a later ReadFromXML or save reports the
             ' converted units.
             MyU = MyUnits

@@ -14,7 +14,7 @@ Imports System.Text.Json
 
 Partial Module MOD_ImportFHWAdatabase
 
-    Private Function ImportFHWAPileNonHelicalSectionFixed(foundation As FHWAFoundation, ByRef pile As Pile, ByRef b As Boring, ByRef iConc As Integer) As List(Of Object)
+    Private Function ImportFHWAPileNonHelicalSectionFixed(foundation As FHWAFoundation, ByRef pile As Pile, ByRef b As BoringHelpers.Boring, ByRef iConc As Integer) As List(Of Object)
         Dim sections As New List(Of Object)()
         ' Plug condition 1 is the default for every type, and only SH sets it to 0. It is set
         ' before the Try so the fallback path keeps it too.
@@ -130,7 +130,7 @@ Partial Module MOD_ImportFHWAdatabase
         Return -1
     End Function
 
-    Private Sub ConfigureFHWADesignSectionFixed(ByRef ds As DesignSection, foundation As FHWAFoundation,
+    Private Sub ConfigureFHWADesignSectionFixed(ByRef ds As MOD_DesignSection.DesignSection, foundation As FHWAFoundation,
                                           projectData As FHWAProjectData, pile As Pile, DLoffsetTOP As Double)
         ' Any failure is only logged, so ds may be left partly configured.
         Try
@@ -234,7 +234,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <param name="ds"></param>
     ''' <param name="foundation"></param>
     ''' <param name="loadTests"></param>
-    Private Sub LinkFHWALoadTestsToFoundationFixed(ByRef ds As DesignSection, foundation As FHWAFoundation, loadTests As List(Of FHWALoadTest))
+    Private Sub LinkFHWALoadTestsToFoundationFixed(ByRef ds As MOD_DesignSection.DesignSection, foundation As FHWAFoundation, loadTests As List(Of FHWALoadTest))
         Try
             ' Early exit if no load tests
             Dim fndLoadTests As List(Of FHWALoadTest) = loadTests?.Where(Function(test) test.PileKey = foundation.PileDesignation OrElse
@@ -394,7 +394,7 @@ Partial Module MOD_ImportFHWAdatabase
     End Function
 
 
-    Private Function FindBestMatchingBoringFHWAFixed(borings As List(Of Boring), foundation As FHWAFoundation, ByRef iDS As Integer) As Integer
+    Private Function FindBestMatchingBoringFHWAFixed(borings As List(Of BoringHelpers.Boring), foundation As FHWAFoundation, ByRef iDS As Integer) As Integer
         Try
 
             ' First try to match by name

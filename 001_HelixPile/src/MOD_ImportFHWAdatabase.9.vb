@@ -263,7 +263,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Clean up load test names by removing pile designation and ensuring unique sequential naming
     ''' </summary>
     ''' <param name="L">Array of LoadTest objects to clean up</param>
-    Private Sub CleanUpLoadTestNames(L() As LoadTest)
+    Private Sub CleanUpLoadTestNames(L() As MOD_LoadTest.LoadTest)
         ' Validate input
         If L Is Nothing OrElse L.Count = 0 Then Return
 
@@ -360,7 +360,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <summary>
     ''' Clean up load test names after merging
     ''' </summary>
-    Private Sub CleanUpLoadTestNamesWithDefaults(L() As LoadTest)
+    Private Sub CleanUpLoadTestNamesWithDefaults(L() As MOD_LoadTest.LoadTest)
         If L Is Nothing OrElse L.Count = 0 Then Return
 
         Try
@@ -528,7 +528,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <summary>
     ''' Simple logic: find where continuation begins (where load increases after initial seating) 
     ''' </summary>
-    Private Function FindContinuationStartIndex(continuationTest As LoadTest) As Integer
+    Private Function FindContinuationStartIndex(continuationTest As MOD_LoadTest.LoadTest) As Integer
         Try
             ' Step 1: Skip past initial seating points (≤ 1 kN with small settlement)
             Dim seatingPointCount As Integer = 0

@@ -268,7 +268,7 @@ MyErr:
         ''' Scaling is applied on every call, so calling twice applies the factors twice. Rounding
         ''' happens after scaling: 12.345 with F=2 and rF=1 gives 24.7.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
             If PY.P IsNot Nothing Then
                 Dim UB As Integer
                 Dim i As Integer

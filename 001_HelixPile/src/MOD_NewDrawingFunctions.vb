@@ -7,7 +7,7 @@ Module MOD_NewDrawingFunctions
     ''' MyColor. Each category sits in its own Try, so a missing or broken collection skips only
     ''' that category.
     ''' </summary>
-    Public Function DrawSelectedPaths(ByRef g As Graphics, ByRef DS As DesignSection, ByRef nDES As Integer, ByRef iST As Integer, ByRef MyColor As System.Drawing.Color)
+    Public Function DrawSelectedPaths(ByRef g As Graphics, ByRef DS As MOD_DesignSection.DesignSection, ByRef nDES As Integer, ByRef iST As Integer, ByRef MyColor As System.Drawing.Color)
         With DS
             Dim n As Integer
             Dim myP As New System.Drawing.Pen(MyColor)
@@ -143,7 +143,7 @@ Module MOD_NewDrawingFunctions
     ''' and the scales in MyG. It has to run after the view or data change and before any Detect
     ''' call, or clicks are tested against old outlines.
     ''' </summary>
-    Public Sub UpdateDetectionPaths(ByRef DS As DesignSection, ByRef nDES As Integer, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyN As Integer, ByRef g As Graphics, ByRef SCLload As Double, ByRef limYmin As Double, ByRef limYmax As Double, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef SCLlineLoad As Double, ByRef MyViewInfo As ProjectInformation, ByRef P3 As Project3D_Deep)
+    Public Sub UpdateDetectionPaths(ByRef DS As MOD_DesignSection.DesignSection, ByRef nDES As Integer, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyN As Integer, ByRef g As Graphics, ByRef SCLload As Double, ByRef limYmin As Double, ByRef limYmax As Double, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef SCLlineLoad As Double, ByRef MyViewInfo As ProjectInformation, ByRef P3 As Project3D_Deep)
         Dim i As Integer
         Dim x1, y1 As Double
         Try
@@ -320,7 +320,7 @@ Module MOD_NewDrawingFunctions
     ''' cleared and at most one is selected again. ChangeHasOccured is only ever set True and never
     ''' reset, so the caller starts it False and can pass it through several detectors in turn.
     ''' </summary>
-    Public Function DetectStagePointLpixel(ByVal MyST As Stage, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
+    Public Function DetectStagePointLpixel(ByVal MyST As MOD_StageClass.Stage, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
         Dim nmax, n As Integer
         ' An empty array gives nmax = -1, all loops are skipped and -1 is returned.
         nmax = MyST.SurfaceL.GetUpperBound(0)
@@ -391,7 +391,7 @@ Module MOD_NewDrawingFunctions
     ''' Applies the same exclusive selection to the pile caps' own outlines, not to the piles inside
     ''' them.
     ''' </summary>
-    Public Function DetectPileCapPixel(ByVal MySP As List(Of Footing), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
+    Public Function DetectPileCapPixel(ByVal MySP As List(Of MOD_Footings.Footing), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
         Dim nmax, n As Integer
         Dim SelPileIndex As Integer = -1
         Try
@@ -428,7 +428,7 @@ Module MOD_NewDrawingFunctions
     ''' nothing is hit. Caps after the hit are not visited, so their piles keep their earlier
     ''' selection flags.
     ''' </summary>
-    Public Function DetectPileCapandFootingPilePixel(ByVal MySP As List(Of Footing),
+    Public Function DetectPileCapandFootingPilePixel(ByVal MySP As List(Of MOD_Footings.Footing),
                                                          ByRef MyX As Integer,
                                                          ByRef MyY As Integer,
                                                          ByRef ChangeHasOccured As Boolean,
@@ -453,7 +453,7 @@ Module MOD_NewDrawingFunctions
     ''' Applies exclusive selection among one cap's piles, whose outline sits two levels down at
     ''' MyPile.MyPile.
     ''' </summary>
-    Public Function DetectFootingPilePixel(ByVal MySP As List(Of FootingPile),
+    Public Function DetectFootingPilePixel(ByVal MySP As List(Of MOD_Footings.FootingPile),
                                               ByRef MyX As Integer,
                                               ByRef MyY As Integer,
                                               ByRef ChangeHasOccured As Boolean) As Integer
@@ -490,7 +490,7 @@ Module MOD_NewDrawingFunctions
     ''' <summary>
     ''' Applies the same exclusive selection to surcharges.
     ''' </summary>
-    Public Function DetectSurchargePixel(ByRef MySP As List(Of Surcharge), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
+    Public Function DetectSurchargePixel(ByRef MySP As List(Of MOD_Surcharges.Surcharge), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
         Dim nmax, n As Integer
         Dim SelPileIndex As Integer = -1
         Try
@@ -524,7 +524,7 @@ Module MOD_NewDrawingFunctions
     ''' <summary>
     ''' Applies the same exclusive selection to line loads.
     ''' </summary>
-    Public Function DetectLineLoadPixel(ByRef MySP As List(Of LineLoad), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
+    Public Function DetectLineLoadPixel(ByRef MySP As List(Of LineLoads.LineLoad), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
         Dim nmax, n As Integer
         Dim SelPileIndex As Integer = -1
         Try
@@ -616,7 +616,7 @@ Module MOD_NewDrawingFunctions
     ''' This one does not clear first: the click selects or deselects the boring directly, and a hit
     ''' returns the caller's MyIndex.
     ''' </summary>
-    Public Function DetectBoringPixel(ByRef MySP As Boring, ByRef MyIndex As Integer, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
+    Public Function DetectBoringPixel(ByRef MySP As BoringHelpers.Boring, ByRef MyIndex As Integer, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
         Dim SelPileIndex As Integer = -1
         Try
             Dim CurentState As Boolean = MySP.DetectPath.IsSelected
@@ -640,7 +640,7 @@ Module MOD_NewDrawingFunctions
     ''' Both side paths are tested and both can end up selected; any hit returns 0. On an exception
     ''' both side paths are replaced with empty, unselected ones.
     ''' </summary>
-    Public Function DetectWaterPixel(ByRef DS As DesignSection, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean, ByRef MyN As Integer) As Integer
+    Public Function DetectWaterPixel(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean, ByRef MyN As Integer) As Integer
         Dim SelPileIndex As Integer = -1
         Dim iCount As Integer = 0
         Dim CurentState(iCount + 1) As Boolean
@@ -814,7 +814,7 @@ Module MOD_NewDrawingFunctions
                                        ByRef Xo As Integer,
                                        ByRef Yo As Integer,
                                        ByVal SCLload As Double,
-                                       ByRef DS As DesignSection)
+                                       ByRef DS As MOD_DesignSection.DesignSection)
             ' GeneralType 1 builds a helical pile from HelicalAnchors(MySP.Index), 0 builds the
             ' non-helical section outline and 2 builds the stone column. Any other value leaves
             ' GRP untouched.
@@ -832,8 +832,8 @@ Module MOD_NewDrawingFunctions
         ''' free length from the head (x1, y1) to (x2, y2), then a wider band of half-width Dmax
         ''' runs over the fixed length to (x3, y3).
         ''' </summary>
-        Public Sub GenerateFromTieback(ByRef MySP As Support,
-                                       ByRef MyTB As Tieback,
+        Public Sub GenerateFromTieback(ByRef MySP As ModMain.Support,
+                                       ByRef MyTB As MOD_Tiebacks.Tieback,
                                        ByVal MyStage As Integer,
                                        ByRef MyG As GraphSetting,
                                        ByRef MyI As ProjectInformation,
@@ -1359,8 +1359,8 @@ Module MOD_NewDrawingFunctions
         ''' Surcharges with IsSurface follow the ground surface between X1 and X2. All others are a
         ''' straight band between their two end points.
         ''' </summary>
-        Public Sub GenerateFromSurcharge(ByRef MySU As Surcharge,
-                                         ByRef ST() As Stage,
+        Public Sub GenerateFromSurcharge(ByRef MySU As MOD_Surcharges.Surcharge,
+                                         ByRef ST() As MOD_StageClass.Stage,
                                          ByVal MyStage As Integer,
                                          ByRef MyG As GraphSetting,
                                          ByRef MyI As ProjectInformation,
@@ -1382,8 +1382,8 @@ Module MOD_NewDrawingFunctions
         ''' <summary>
         ''' Band between the ground surface points and the load tips above them, for stage MyStage.
         ''' </summary>
-        Public Sub GenerateFromSurfaceSurcharge(ByRef MySU As Surcharge,
-                                         ByRef ST() As Stage,
+        Public Sub GenerateFromSurfaceSurcharge(ByRef MySU As MOD_Surcharges.Surcharge,
+                                         ByRef ST() As MOD_StageClass.Stage,
                                          ByVal MyStage As Integer,
                                          ByRef MyG As GraphSetting,
                                          ByRef MyI As ProjectInformation,
@@ -1501,8 +1501,8 @@ Module MOD_NewDrawingFunctions
         ''' four-point quadrilateral from (X1, Z1) to (X2, Z2). Handle and ActualX/ActualY are not
         ''' set here.
         ''' </summary>
-        Public Sub GenerateFromSurchargeGeneral(ByRef MySU As Surcharge,
-                                         ByRef ST() As Stage,
+        Public Sub GenerateFromSurchargeGeneral(ByRef MySU As MOD_Surcharges.Surcharge,
+                                         ByRef ST() As MOD_StageClass.Stage,
                                          ByVal MyStage As Integer,
                                          ByRef MyG As GraphSetting,
                                          ByRef MyI As ProjectInformation,
@@ -1567,7 +1567,7 @@ Module MOD_NewDrawingFunctions
         ''' 5, drawn 50 pixels long at scale 10. If the angle lookup throws, the arrow lies at angle
         ''' 0.
         ''' </summary>
-        Public Sub GenerateFromLineLoad(ByRef g As Graphics, ByVal MyL As LineLoad, ByVal MyStage As Integer, ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, ByVal SCLLOAD As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath)
+        Public Sub GenerateFromLineLoad(ByRef g As Graphics, ByVal MyL As LineLoads.LineLoad, ByVal MyStage As Integer, ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, ByVal SCLLOAD As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath)
             Dim x1, y1 As Integer
             Dim Qload As Double = SCLLOAD
             Dim Qlength As Integer = 8
@@ -1952,7 +1952,7 @@ Module MOD_NewDrawingFunctions
         ''' When on the side, it is a box as wide as the widest layer label plus 20, from the top
         ''' down to the graph bottom.
         ''' </summary>
-        Public Sub GenerateFromBoringSection(ByRef g As Graphics, ByVal MyB As Boring, ByVal MyG As GraphSetting, ByVal MyN As Integer, ByRef DS As DesignSection, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef MyFont As Font, ByRef MyFontC As Font, ByVal ShowOnSideB As Boolean, ByRef PlaceAtRightIfApplicableB As Boolean, ByRef Soils As List(Of Soil))
+        Public Sub GenerateFromBoringSection(ByRef g As Graphics, ByVal MyB As BoringHelpers.Boring, ByVal MyG As GraphSetting, ByVal MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef MyFont As Font, ByRef MyFontC As Font, ByVal ShowOnSideB As Boolean, ByRef PlaceAtRightIfApplicableB As Boolean, ByRef Soils As List(Of Soil))
             Dim x1, y1, y2, i, j As Integer
             Dim Ratio_X As Double = MyG.ScaleX
             Dim Ratio_Y As Double = MyG.ScaleY
@@ -2064,7 +2064,7 @@ Module MOD_NewDrawingFunctions
 
         Public Sub GenerateFromGroundWaterTable(ByRef g As Graphics,
                                                 ByVal MyWT As GroundWaterStageData,
-                                                ByVal MyST As Stage,
+                                                ByVal MyST As MOD_StageClass.Stage,
                                                 ByVal MyStage As Integer,
                                                 ByRef MyG As GraphSetting,
                                                 ByRef MyI As ProjectInformation,
@@ -2074,7 +2074,7 @@ Module MOD_NewDrawingFunctions
                                                 ByRef Xo As Integer,
                                                 ByRef Yo As Integer,
                                                 ByRef DP As DetectionPath,
-                                                ByRef DS As DesignSection)
+                                                ByRef DS As MOD_DesignSection.DesignSection)
             Dim x1, y1, x2, y2 As Integer
             Dim myP As New Pen(Color.DimGray)
             Dim myB As New SolidBrush(Color.LightBlue)

@@ -12,7 +12,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="DS"></param>
         ''' <param name="HP"></param>
         ''' <returns></returns>
-        Public Function Return_ShaftGroutDiameterAtPoint(ByRef SP As StressPoint, ByRef iP As Integer, ByRef H As Helical_Anchor, ByRef DS As DesignSection, ByRef HP As Helical_Pile, OptIncludeExternalRC As Boolean, Optional MyFIN As PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutDiameterAtPoint(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, OptIncludeExternalRC As Boolean, Optional MyFIN As MOD_PileFins.PileFinConfiguration = Nothing) As Double
             Dim ans As Double
 
             ans = H.DP * DS.ProjectInfo.ConvDX
@@ -81,7 +81,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Passing DP = 0 yields the fin depth alone. The span start comes from the anchor's fin
         ''' arrangement.
         ''' </summary>
-        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As PileFinConfiguration, ByRef LPOS As Double, ByRef H As Helical_Anchor, ByRef MyI As ProjectInformation, ByRef DP As Double, ByRef LPILE As Double) As Double
+        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As MOD_PileFins.PileFinConfiguration, ByRef LPOS As Double, ByRef H As Helical_Anchor, ByRef MyI As ProjectInformation, ByRef DP As Double, ByRef LPILE As Double) As Double
 
             Dim lstartFIN As Double = H.MyFin.GetLstart(LPILE, 0)
             If lstartFIN >= 0 AndAlso (LPOS >= lstartFIN And LPOS <= lstartFIN + MyFIN.GetLength(MyI.ConvDX)) Then
@@ -96,7 +96,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Same as the overload above, but the span start comes from the given arrangement.
         ''' </summary>
-        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As PileFinConfiguration, ByRef LPOS As Double, ByRef MyA As PileFinArrangement, ByRef MyI As ProjectInformation, ByRef DP As Double, ByRef LPILE As Double) As Double
+        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As MOD_PileFins.PileFinConfiguration, ByRef LPOS As Double, ByRef MyA As MOD_PileFins.PileFinArrangement, ByRef MyI As ProjectInformation, ByRef DP As Double, ByRef LPILE As Double) As Double
 
             Dim lstartFIN As Double = MyA.GetLstart(LPILE, 0)
             If lstartFIN >= 0 AndAlso (LPOS >= lstartFIN And LPOS <= lstartFIN + MyFIN.GetLength(MyI.ConvDX)) Then
@@ -117,7 +117,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="DS"></param>
         ''' <param name="HP"></param>
         ''' <returns></returns>
-        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef SP As StressPoint, ByRef iP As Integer, ByRef H As Helical_Anchor, ByRef DS As DesignSection, ByRef HP As Helical_Pile, Optional MyFIN As PileFinConfiguration = Nothing) As Double
+        Public Function Return_ShaftGroutPerimeterAtPoint(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, Optional MyFIN As MOD_PileFins.PileFinConfiguration = Nothing) As Double
             Dim ans As Double
 
             Dim ShaftDIAMETER As Double = H.DP * DS.ProjectInfo.ConvDX
@@ -208,7 +208,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Sets D_Shaft for a non-helical pile from the section that contains each stress point.
         ''' Tapered sections interpolate from PreviousSection.
         ''' </summary>
-        Public Sub Set_Dshaft_AtStressPointsNH(ByRef SP As StressPoint, ByRef HP As Helical_Pile)
+        Public Sub Set_Dshaft_AtStressPointsNH(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile)
 
 
             Dim ns As Integer = SP.X.GetUpperBound(0)
@@ -246,7 +246,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Fills the plan widths xWidth and yWidth for non-helical piles, then widens them where
         ''' fins are present.
         ''' </summary>
-        Public Sub Set_XYwidthsStressPointsNH(ByRef SP As StressPoint, ByRef HP As Helical_Pile, ByRef MyI As ProjectInformation)
+        Public Sub Set_XYwidthsStressPointsNH(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile, ByRef MyI As ProjectInformation)
 
             Dim Hs As New List(Of Double)
             Dim Bs As New List(Of Double)
@@ -428,7 +428,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Stone-column counterpart of Set_Dshaft_AtStressPointsNH, using each column's D and
         ''' getDside over tapers.
         ''' </summary>
-        Public Sub Set_Dshaft_AtStressPointsStoneColumns(ByRef SP As StressPoint, ByRef HP As Helical_Pile)
+        Public Sub Set_Dshaft_AtStressPointsStoneColumns(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile)
 
             Dim ns As Integer = SP.X.GetUpperBound(0)
             Dim i As Integer
@@ -458,7 +458,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub Set_XYwidthsStressPointsStoneColumns(ByRef SP As StressPoint, ByRef HP As Helical_Pile, ByRef MyI As ProjectInformation)
+        Public Sub Set_XYwidthsStressPointsStoneColumns(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile, ByRef MyI As ProjectInformation)
 
             Dim Hs As New List(Of Double)
             Dim Bs As New List(Of Double)
@@ -515,7 +515,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="DS"></param>
         ''' <param name="HP"></param>
         ''' <param name="OptIncludeExternalRC"></param>
-        Public Sub Set_Dshaft_AtStressPoints(ByRef SP As StressPoint, ByRef H As Helical_Anchor, ByRef DS As DesignSection, ByRef HP As Helical_Pile, OptIncludeExternalRC As Boolean, OptConsiderFINS As Boolean)
+        Public Sub Set_Dshaft_AtStressPoints(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, OptIncludeExternalRC As Boolean, OptConsiderFINS As Boolean)
 
 
             Dim MyFIN As PileFinConfiguration = Nothing
@@ -622,7 +622,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Integrates the equivalent cylinder perimeter around the helical plates along the pile
         ''' and also stores the cylinder diameter at every stress point.
         ''' </summary>
-        Public Function Return_CylinderGEO(ByRef H As Helical_Anchor, ByRef DS As DesignSection, ByRef SP As StressPoint, ByRef HP As Helical_Pile) As Double
+        Public Function Return_CylinderGEO(ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile) As Double
             Dim ShaftDIAMETER As Double = H.DP
             Dim MyI As ProjectInformation = DS.ProjectInfo
 

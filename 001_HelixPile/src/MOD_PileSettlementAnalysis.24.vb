@@ -9,9 +9,9 @@ Partial Module MOD_PileSettlementAnalysis
         ''' element, then iterates them into HRES.PYresponse(MyN).
         ''' </summary>
         Public Sub PerformSettlementAnalysis_PlateModeNH(ByRef MyN As Integer,
-                                                      ByRef DS1 As DesignSection,
+                                                      ByRef DS1 As MOD_DesignSection.DesignSection,
                                                       ByRef tempUserCode As General_SoilCode,
-                                                      ByRef MyB As Boring,
+                                                      ByRef MyB As BoringHelpers.Boring,
                                                       ByRef MySoils As List(Of Soil),
                                                       ByRef OptPerformTension As Boolean,
                                                       ByRef HP As Helical_Pile,
@@ -251,9 +251,9 @@ Partial Module MOD_PileSettlementAnalysis
         ''' StressPoints.PYpileSTR rather than an EA per element.
         ''' </summary>
         Public Sub PerformSettlementAnalysis_NonLinearPileSection(ByRef MyN As Integer,
-                                                      ByRef DS1 As DesignSection,
+                                                      ByRef DS1 As MOD_DesignSection.DesignSection,
                                                       ByRef tempUserCode As General_SoilCode,
-                                                      ByRef MyB As Boring,
+                                                      ByRef MyB As BoringHelpers.Boring,
                                                       ByRef MySoils As List(Of Soil),
                                                       ByRef OptPerformTension As Boolean,
                                                       ByRef HP As Helical_Pile,

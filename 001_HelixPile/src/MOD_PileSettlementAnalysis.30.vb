@@ -7,10 +7,10 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Sub CalculateStructuralCapacityWithCodesStressPointNH(ByRef MyN As Integer _
                                            , ByRef SP As Helical_Pile _
-                                           , ByRef DS As DesignSection _
+                                           , ByRef DS As MOD_DesignSection.DesignSection _
                                            , ByRef H() As Helical_Anchor _
                                            , ByRef MyXL As MyXML_Result _
-                                           , ByRef STRP As StressPoint _
+                                           , ByRef STRP As MOD_HelicalPileResults.StressPoint _
                                            , ByRef iSTRP As Integer _
                                            , ByVal UseMobilizedAxialB As Boolean _
                                            , ByRef RES As HelicalPileResults _

@@ -8,8 +8,8 @@ Partial Module MOD_PileSettlementAnalysis
         ''' PileGroupFEM. Pile lists SP, HA, Pred, PRedAxial, PRedAxialBearing, Predxx, Predyy,
         ''' MyAxLoads and MyLoadsTrap are indexed in the same order as F.Piles.
         ''' </summary>
-        Public Sub PerformFEMAnalysisPilegroup(ByRef F As Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, _
-                                               ByVal OptRecalcCap As Boolean, ByRef DS As DesignSection, ByRef SP As List(Of FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), _
+        Public Sub PerformFEMAnalysisPilegroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef LatAnalysisType As Integer, _
+                                               ByVal OptRecalcCap As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As List(Of MOD_Footings.FootingPile), ByRef HA As List(Of Helical_Analysis_Settings), _
                                                ByRef MyAxLoads As List(Of LoadGroup), ByRef MyLoadsTrap As List(Of TrapLoadGroup), ByRef Pred() As PYred, ByRef PRedAxial() As PYred, ByRef PRedAxialBearing() As PYred, _
                                                ByRef Predxx() As PYred, ByRef Predyy() As PYred, ByRef PYraftC As PYresponse, ByRef MySoils As List(Of Soil), _
                                                ByRef tempFTC As FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer)

@@ -1,6 +1,6 @@
 Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
-        Public Sub Set3DgraphCapResults(ByRef F As Footing)
+        Public Sub Set3DgraphCapResults(ByRef F As MOD_Footings.Footing)
             For Each P In F.Piles
                 For j As Integer = 0 To P.MyPile.MyRes.StressPoints.GetUpperBound(0)
                     PyPile.InterpolateStresspointfor3Dcapacities(40, P.MyPile.MyRes.StressPoints(j))
@@ -93,7 +93,7 @@ myerror:
             MyC.SetReinforcementLayerAreas()
             Return myRCsolver.ConcreteSection_ShearCapacity(MyC, CC, MyXML, MyL, OptIncludeAxial, NposAxial, Myphi, IsELU, MyI, False, PHI_GFRPI_fcd, MPLwithConcrete, MPLwithoutConcrete)
         End Function
-        Public Sub SetPileCombinedDXallStages(ByRef PL As List(Of FootingPile))
+        Public Sub SetPileCombinedDXallStages(ByRef PL As List(Of MOD_Footings.FootingPile))
             For Each P In PL
                 SetPileCombinedDXallStages(P.MyPile.MyRes)
             Next
@@ -107,7 +107,7 @@ myerror:
                 Next
             End If
         End Sub
-        Public Sub SetCombinedDX(ByRef S As StressPoint)
+        Public Sub SetCombinedDX(ByRef S As MOD_HelicalPileResults.StressPoint)
 
             'set total drift at a pile
             If S.PYpileRES IsNot Nothing Then
@@ -117,12 +117,12 @@ myerror:
                 Next
             End If
         End Sub
-        Public Sub SetCombinedMomentsAllStages(ByRef PL As List(Of FootingPile))
+        Public Sub SetCombinedMomentsAllStages(ByRef PL As List(Of MOD_Footings.FootingPile))
             For Each MyP In PL
                 MyP.MyPile.MyRes.SetCombinedStressPointResults()
             Next
         End Sub
-        Public Function GenerateAxialInteractionListForFootingPilesAllStages(ByRef F As Footing, ByRef nStages As Integer, ByRef MyI As ProjectInformation, ByRef iPile As Integer, ByRef DS As DesignSection, ByRef Soils As List(Of Soil)) As List(Of Double)
+        Public Function GenerateAxialInteractionListForFootingPilesAllStages(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef MyI As ProjectInformation, ByRef iPile As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of Soil)) As List(Of Double)
             'this function sets the inteaction coefficient stage by stage
             'accounting for the active pile at its stage and the loads the inactive ones.
             Dim R As New List(Of Double)
@@ -142,13 +142,13 @@ myerror:
             Next
             Return R
         End Function
-        Public Function GenerateAxialInteractionFactorForFootingPilesAtStageBearing(ByRef F As Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStageBearing(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInformation) As Double
             'bearing interaction is not capped at the length of only concrete follw the bearing length
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
             Return CalculateAxialInteractionEffectBetweenPileAndPileListBearing(F.Piles(iPile), F.Piles, iPile, MyI)
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListBearing(ByRef P2 As FootingPile, ByRef P1 As List(Of FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListBearing(ByRef P2 As MOD_Footings.FootingPile, ByRef P1 As List(Of MOD_Footings.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInformation) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             For i = 0 To P1.Count - 1
@@ -160,24 +160,24 @@ myerror:
             Zinteraction = Math.Max(Zinteraction, 0.2)
             Return Zinteraction
         End Function
-        Public Function GenerateAxialInteractionFactorForFootingPilesAtStage(ByRef F As Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStage(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInformation) As Double
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
             Return CalculateAxialInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, MyI)
         End Function
-        Public Function GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(ByRef F As Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInformation, ByRef DS As DesignSection, ByRef Soils As List(Of Soil)) As Double
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of Soil)) As Double
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
             Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(MyN1, F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, MyI, DS, Soils)
         End Function
-        Public Function GenerateAxialInteractionFactorsForFootingPiles(ByRef P As List(Of FootingPile), ByRef MyI As ProjectInformation) As List(Of Double)
+        Public Function GenerateAxialInteractionFactorsForFootingPiles(ByRef P As List(Of MOD_Footings.FootingPile), ByRef MyI As ProjectInformation) As List(Of Double)
             Dim Zinteraction As New List(Of Double)
             For i = 0 To P.Count - 1
                 Zinteraction.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(P(i).MyPile.MyPile, P, i, MyI))
             Next
             Return Zinteraction
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenPileAndPileList(ByRef P2 As Helical_Pile, ByRef P1 As List(Of FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileList(ByRef P2 As Helical_Pile, ByRef P1 As List(Of MOD_Footings.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInformation) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             For i = 0 To P1.Count - 1
@@ -192,7 +192,7 @@ myerror:
             Zinteraction = Math.Max(Zinteraction, 0.2)
             Return Zinteraction
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(ByRef ist As Integer, ByRef P2 As Helical_Pile, ByRef P1 As List(Of FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInformation, ByRef DS As DesignSection, ByRef Soils As List(Of Soil)) As Double
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(ByRef ist As Integer, ByRef P2 As Helical_Pile, ByRef P1 As List(Of MOD_Footings.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of Soil)) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             Dim PD As New poulosDavis
@@ -296,7 +296,7 @@ myerror:
             dx = 0.1162 * Math.Log(dx) + 1
             Return (dx)
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef P1 As FootingPile, ByRef P2 As FootingPile, ByRef MyI As ProjectInformation) As Double
+        Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef P1 As MOD_Footings.FootingPile, ByRef P2 As MOD_Footings.FootingPile, ByRef MyI As ProjectInformation) As Double
             'interaction between pile 1 and pile 2 based on bearing length 
             Dim i As Integer = 0
             ' Non-helical piles use the last segment's diameter for the bearing zone. A belled
@@ -334,7 +334,7 @@ myerror:
             Return (dx)
         End Function
 
-        Public Function GenerateBearingInteractionListForFootingPilesAllStages(ByRef F As Footing, ByRef nStages As Integer, ByRef MyI As ProjectInformation, ByRef iPile As Integer, ByRef DS As DesignSection, ByRef Soils As List(Of Soil)) As List(Of Double)
+        Public Function GenerateBearingInteractionListForFootingPilesAllStages(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef MyI As ProjectInformation, ByRef iPile As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of Soil)) As List(Of Double)
             'this function sets the inteaction coefficient stage by stage
             'accounting for the active pile at its stage and the loads the inactive ones.
             Dim R As New List(Of Double)
@@ -354,12 +354,12 @@ myerror:
             Next
             Return R
         End Function
-        Public Function GenerateBearinglInteractionFactorForFootingPilesAtStage(ByRef F As Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function GenerateBearinglInteractionFactorForFootingPilesAtStage(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInformation) As Double
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
             Return CalculateBearingInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, MyI)
         End Function
-        Public Function CalculateBearingInteractionEffectBetweenPileAndPileList(ByRef P2 As Helical_Pile, ByRef P1 As List(Of FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function CalculateBearingInteractionEffectBetweenPileAndPileList(ByRef P2 As Helical_Pile, ByRef P1 As List(Of MOD_Footings.FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInformation) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             For i = 0 To P1.Count - 1
@@ -412,7 +412,7 @@ myerror:
             Next
 
         End Sub
-        Public Shared Function GetPileCapCriticalSummary(ByRef FT As List(Of Footing)) As PileCapCriticalResults
+        Public Shared Function GetPileCapCriticalSummary(ByRef FT As List(Of MOD_Footings.Footing)) As PileCapCriticalResults
             Dim Pret As New PileCapCriticalResults
             For Each ft1 In FT
                 ' The footings' cap summaries are folded into one set of extremes in the same way.
@@ -439,7 +439,7 @@ myerror:
             Next
             Return Pret
         End Function
-        Public Sub SummarizeCriticalLateralPileResultsFooting(ByRef FT As Footing)
+        Public Sub SummarizeCriticalLateralPileResultsFooting(ByRef FT As MOD_Footings.Footing)
             For Each P In FT.Piles
                 ' A failure on one pile is swallowed so that the remaining piles are still
                 ' summarized.

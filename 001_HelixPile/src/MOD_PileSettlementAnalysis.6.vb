@@ -537,7 +537,7 @@ L0:
         ''' same way and differ only in where the factor comes from. Any other TorqueMethod returns
         ''' 0.
         ''' </summary>
-        Public Function CalculateTorqueInstallation(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef DS As DesignSection, ByRef SP As StressPoint, ByRef HP As Helical_Pile, _
+        Public Function CalculateTorqueInstallation(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile, _
                                                 ByRef HA As Helical_Analysis_Settings, ByRef RES As HelicalPileResults) As Double
 
             'MyN is the stress point number.

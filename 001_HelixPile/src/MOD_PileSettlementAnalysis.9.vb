@@ -14,9 +14,9 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub CalculateStressPointDesignShearNH _
         (ByRef P3 As Project3D_Deep, ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring, ByVal nF As Integer,
          ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
-         ByRef DS As DesignSection, ByRef UseSoilBonds As Boolean,
+         ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean,
          ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
-         ByRef tempECHO As String, ByRef STRP As StressPoint, ByRef MyXL As MyXML_Result,
+         ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyXL As MyXML_Result,
          ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults,
          ByVal OptionLimitSVEtoTopOfPile As Boolean, ByRef IsPlugged As Boolean,
          Optional ByRef IsInnerSkinFriction As Boolean = False)
@@ -161,7 +161,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Later passes overwrite earlier ones: base type, then the grout length limit, then the
         ''' external pipe, then the external RC.
         ''' </summary>
-        Sub PassSectionTypeToStressPoints(ByRef STRP As StressPoint, ByRef MyN As Integer, ByRef HA As Helical_Anchor,
+        Sub PassSectionTypeToStressPoints(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyN As Integer, ByRef HA As Helical_Anchor,
                                           ByRef HP As Helical_Pile)
 
             Dim tL As Double
@@ -232,7 +232,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef LOADTYPE As Integer,
+        Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef LOADTYPE As Integer,
                                                 ByRef MyXL As MyXML_Result, ByRef FS_SHAFT As Double,
                                                 ByRef HP As Helical_Pile) As Double
             Dim tempUserCode As New MOD_SoilCodes.General_SoilCode
@@ -245,7 +245,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Function
 
-        Public Function Return_DesignPileWeightBase(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef LOADTYPE As Integer,
+        Public Function Return_DesignPileWeightBase(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef LOADTYPE As Integer,
                                                     ByRef MyXL As MyXML_Result, ByRef FS_SHAFT As Double, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
                                                     ByRef HP As Helical_Pile) As Double
             Dim z As Double

@@ -264,7 +264,7 @@ Module MOD_Pile_Settlement_Acceptance
         ''' <summary>
         ''' Only the fixed offset a is scaled here. MaxNetSettlement and mSlope are left unchanged.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef Utemp As UnitConversion)
+        Public Sub ModifyUnits(ByRef Utemp As ModMain.UnitConversion)
             Me.a *= Utemp.Dx
         End Sub
         Public Function ReturnYatP(ByRef P As Double, ByRef Dp As Double, ByRef Ds As Double, ByRef Kpile As Double,

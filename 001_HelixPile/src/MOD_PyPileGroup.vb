@@ -34,7 +34,7 @@ Module MOD_PyPileGroup
                 Pypiles.Add(piles(i))
             Next
         End Sub
-        Public Sub CreateTclModel(ByVal tclSaveDir As String, ByVal tclfileName As String, ByRef ppiles As List(Of FootingPile), ByRef ist As Integer, ByRef meshresults As PileCapMeshResults, ByRef meshresultsDYN As List(Of PileCapMeshResults), ByRef slabsprings As List(Of slabSpring), ByRef OptTreatAsRaft As Boolean, ByRef FS_RES As Double, ByRef latoptions As LateralPileAnalysisAssumptions)
+        Public Sub CreateTclModel(ByVal tclSaveDir As String, ByVal tclfileName As String, ByRef ppiles As List(Of MOD_Footings.FootingPile), ByRef ist As Integer, ByRef meshresults As PileCapMeshResults, ByRef meshresultsDYN As List(Of PileCapMeshResults), ByRef slabsprings As List(Of slabSpring), ByRef OptTreatAsRaft As Boolean, ByRef FS_RES As Double, ByRef latoptions As LateralPileAnalysisAssumptions)
 
             Dim tclfile As String
             tclfile = tclSaveDir + tclfileName + ".tcl"
@@ -250,7 +250,7 @@ Module MOD_PyPileGroup
             End While
             reader.Dispose()
         End Sub
-        Public Sub CreateTclModelLORNETIA(ByRef F As Footing, ByRef foundationID As Integer, ByVal tclSaveDir As String, ByVal tclfileName As String, ByRef ppiles As List(Of FootingPile), ByRef ist As Integer, ByRef bentid As NodeLORNETIA, ByRef meshresults As PileCapMeshResults, ByRef OptTreatAsRaft As Boolean, ByRef FS_RES As Double, ByRef NodeIndex As Integer, ByRef ElementIndex As Integer, ByRef sectionIndex As Integer, ByRef materialIndex As Integer)
+        Public Sub CreateTclModelLORNETIA(ByRef F As MOD_Footings.Footing, ByRef foundationID As Integer, ByVal tclSaveDir As String, ByVal tclfileName As String, ByRef ppiles As List(Of MOD_Footings.FootingPile), ByRef ist As Integer, ByRef bentid As NodeLORNETIA, ByRef meshresults As PileCapMeshResults, ByRef OptTreatAsRaft As Boolean, ByRef FS_RES As Double, ByRef NodeIndex As Integer, ByRef ElementIndex As Integer, ByRef sectionIndex As Integer, ByRef materialIndex As Integer)
 
             Dim tclfile As String
             tclfile = tclSaveDir + tclfileName + ".tcl"
@@ -323,7 +323,7 @@ Module MOD_PyPileGroup
 
 
         End Sub
-        Public Sub getresultsLORNETIA(ByRef foundation As Footing, ByVal tclSaveDir As String, ByRef ppiles As List(Of FootingPile), ByRef ist As Integer, ByRef meshresults As PileCapMeshResults, ByRef OptTreatAsRaft As Boolean)
+        Public Sub getresultsLORNETIA(ByRef foundation As MOD_Footings.Footing, ByVal tclSaveDir As String, ByRef ppiles As List(Of MOD_Footings.FootingPile), ByRef ist As Integer, ByRef meshresults As PileCapMeshResults, ByRef OptTreatAsRaft As Boolean)
 
 
             analysisResultsPilegroupSLab(meshresults, tclSaveDir, OptTreatAsRaft, False, foundation.id)
@@ -647,7 +647,7 @@ Module MOD_PyPileGroup
 
         End Sub
 
-        Public Sub AddSlabPostProcessing(ByVal F As Footing, ByVal Perimeter As List(Of MeshNodeGMSH), ByVal iST As Integer)
+        Public Sub AddSlabPostProcessing(ByVal F As MOD_Footings.Footing, ByVal Perimeter As List(Of MeshNodeGMSH), ByVal iST As Integer)
             F.CapMeshResults(iST).SlabNodes.Clear()
             For i = 0 To slab.slabnodes.Count - 1
                 ' Plot node ids are 1-based and follow slabnodes order, which is why element node
@@ -680,7 +680,7 @@ Module MOD_PyPileGroup
             Next
 
         End Sub
-        Public Sub AddSlabPostProcessingdyn(ByVal F As Footing, ByVal Perimeter As List(Of MeshNodeGMSH), ByVal iST As Integer, ByVal N As Integer)
+        Public Sub AddSlabPostProcessingdyn(ByVal F As MOD_Footings.Footing, ByVal Perimeter As List(Of MeshNodeGMSH), ByVal iST As Integer, ByVal N As Integer)
             F.CapMeshResultsDyn(iST) = New List(Of PileCapMeshResults)
 
             ' The loop runs from 0 to N inclusive, so N + 1 result sets are created.
@@ -715,12 +715,12 @@ Module MOD_PyPileGroup
                 Next
             Next
         End Sub
-        Public Sub addraftproperties(ByVal pyraftC As PYresponse, ByVal F As Footing, ByRef Klat As Double)
+        Public Sub addraftproperties(ByVal pyraftC As PYresponse, ByVal F As MOD_Footings.Footing, ByRef Klat As Double)
 
             slab.addraftproperties(pyraftC, F, Klat)
 
         End Sub
-        Public Sub addraftpropertiesAtEachPT(ByRef tempFTC As FootingSettlementCalculator, ByRef F As Footing, ByRef MySoils As List(Of Soil), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, qExpCorrectionMethod As Integer, ByRef MyN As Integer)
+        Public Sub addraftpropertiesAtEachPT(ByRef tempFTC As FootingSettlementCalculator, ByRef F As MOD_Footings.Footing, ByRef MySoils As List(Of Soil), ByRef Qfinal As Double, ByRef DQ As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, qExpCorrectionMethod As Integer, ByRef MyN As Integer)
 
             slab.addraftpropertiesFullPYanalysis(tempFTC, F, MySoils, Qfinal, DQ, DS, OptUseBearingLimit, LoadMethod, qExpCorrectionMethod, MyN)
         End Sub

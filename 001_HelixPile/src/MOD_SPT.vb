@@ -72,7 +72,7 @@ Module MOD_SPT
         ''' Only the stress-bearing values are scaled; the Lamda_Ave, Lamda_Low and Lamda_High
         ''' factors are unitless.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As UnitConversion)
+        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion)
             Lamda *= U.S
             If Qmax IsNot Nothing Then
                 If Qmax.Count > 0 Then
@@ -416,7 +416,7 @@ Module MOD_SPT
         ''' <summary>
         ''' Z is always rounded to 3 decimals, while elevations use the unit's own precision U.rL.
         ''' </summary>
-        Public Sub ConvertUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ConvertUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
             Dim i As Integer
             TopEL *= U.L
             WaterEL *= U.L
@@ -589,7 +589,7 @@ Module MOD_SPT
         ''' Samples Steps+1 depths from the bore elevation EL down by Dplus. It returns the smallest
         ''' capped tip pressure and reports average E, G and rEur through ByRef arguments.
         ''' </summary>
-        Public Function GetLowBearingPressure(ByRef MyN As Integer, ByRef DS1 As DesignSection, ByRef ST As Stage, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef SPA As SPT_Bearing_Analysis, ByRef EL As Double, ByRef X As Double, Steps As Double, Dplus As Double, ByRef UseCustomLineMode As Boolean, ByRef OptConsiderSressChanges As Boolean, ByRef EsoilAve As Double, ByRef GsoilAve As Double, ByRef MyNSPT As Double, ByRef MyXL As MyXML_Result, ByRef PILETYPE As Integer, ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
+        Public Function GetLowBearingPressure(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef SPA As SPT_Bearing_Analysis, ByRef EL As Double, ByRef X As Double, Steps As Double, Dplus As Double, ByRef UseCustomLineMode As Boolean, ByRef OptConsiderSressChanges As Boolean, ByRef EsoilAve As Double, ByRef GsoilAve As Double, ByRef MyNSPT As Double, ByRef MyXL As MyXML_Result, ByRef PILETYPE As Integer, ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
 
             Dim Depth() As Double
             Dim TZ() As Double
@@ -722,7 +722,7 @@ Module MOD_SPT
             Return G
         End Function
 
-        Public Sub DrawSPTgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInformation, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphSetting, ByRef DS As DesignSection, ByRef AddYtittle As Integer)
+        Public Sub DrawSPTgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInformation, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphSetting, ByRef DS As MOD_DesignSection.DesignSection, ByRef AddYtittle As Integer)
             ' Any drawing error jumps to L0 and leaves the graph unfinished without notice.
             On Error GoTo L0
 
@@ -821,7 +821,7 @@ Module MOD_SPT
 L0:
         End Sub
 
-        Public Sub DrawRQDgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInformation, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphSetting, ByRef DS As DesignSection, ByRef AddYtittle As Integer)
+        Public Sub DrawRQDgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInformation, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphSetting, ByRef DS As MOD_DesignSection.DesignSection, ByRef AddYtittle As Integer)
             On Error GoTo L0
 
             Dim MaxSPTvalue As Integer = 100
@@ -1400,7 +1400,7 @@ L0:
         ''' elevation minus each elevation. Negative N values are skipped, and -1 is returned when
         ''' none remain.
         ''' </summary>
-        Public Function GetAverageSPTfrom_EL1_To_EL2(ByRef MyB As Boring, ByRef EL1 As Double, ByRef EL2 As Double) As Double
+        Public Function GetAverageSPTfrom_EL1_To_EL2(ByRef MyB As BoringHelpers.Boring, ByRef EL1 As Double, ByRef EL2 As Double) As Double
             Dim Eltop As Double = MyB.MyLayers(1).EL 'elevation of boring
             Dim SptAtDepth As Double
             Dim Npts As Integer = 5

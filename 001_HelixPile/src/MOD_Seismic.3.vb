@@ -7,7 +7,7 @@ Partial Module MOD_Seismic
     Partial Public Class SeismicWallResultCalculator
         Public Shared Sub Draw_SeismicP(ByRef target As PrintPageEventArgs, ByRef MyFontSize As Integer,
                      ByVal MyWidth As Integer, ByVal MyHeight As Integer,
-                     ByRef ST As List(Of Stage),
+                     ByRef ST As List(Of MOD_StageClass.Stage),
                      ByVal MyXo As Integer, ByRef MyYo As Integer, ByRef MyI As ProjectInformation)
 
             Dim DrawLine As Boolean
@@ -208,9 +208,9 @@ Partial Module MOD_Seismic
 
         Public Shared Sub CALC_EQ_Wood(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
                                 ByRef MyW As WallResults,
-                                ByRef ST As Stage, ByRef GWT As GroundWater,
-                                ByRef MyI As ProjectInformation, ByRef MyB As Boring, ByRef tempUserCode As General_SoilCode,
-                                ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As DesignSection,
+                                ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater,
+                                ByRef MyI As ProjectInformation, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As General_SoilCode,
+                                ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As MOD_DesignSection.DesignSection,
                                 ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXMl As Boolean, ByRef MyXML As MyXML_Result, ByRef P3 As Project3D_Deep)
             ' Calculates seismic loads/pressure due to average earthquake acceleration of ax:
             ' where ax = Ainertial, and
@@ -241,7 +241,7 @@ Partial Module MOD_Seismic
         End Sub
         Public Shared Sub CALC_EQ_Wood_Impervious(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
                                  ByRef MyW As WallResults,
-                                 ByRef ST As Stage, ByRef GWT As GroundWater,
+                                 ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater,
                                  ByRef MyI As ProjectInformation, ByRef OptRecordXML As Boolean, ByRef MyXML As MyXML_Result)
             ' Calculates seismic loads/pressure due to average earthquake acceleration of ax:
             ' where ax = Ainertial, and
@@ -455,7 +455,7 @@ Partial Module MOD_Seismic
 
         Public Shared Sub CALC_EQ_Wood_Pervious(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
                                  ByRef MyW As WallResults,
-                                 ByRef ST As Stage, ByRef GWT As GroundWater,
+                                 ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater,
                                  ByRef MyI As ProjectInformation, ByRef OptRecordXML As Boolean, ByRef MyXML As MyXML_Result)
 
             ' Calculates seismic loads/pressure due to average earthquake acceleration of ax:

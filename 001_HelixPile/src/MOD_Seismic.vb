@@ -13,12 +13,12 @@ Partial Module MOD_Seismic
         ''' </summary>
         Public Shared Sub Calculate_Seismic_Pres(ByRef MyN As Integer,
                                                   ByRef MyW As WallResults,
-                                                  ByVal ST As Stage,
-                                                  ByRef MyB As Boring,
+                                                  ByVal ST As MOD_StageClass.Stage,
+                                                  ByRef MyB As BoringHelpers.Boring,
                                                   ByRef tempUserCode As General_SoilCode,
                                                   ByVal IncludeOnlyHydrodynamicB As Boolean,
                                                   ByRef tempECHO As String,
-                                                  ByRef DS As DesignSection,
+                                                  ByRef DS As MOD_DesignSection.DesignSection,
                                                   ByRef MySoils As List(Of Soil),
                                                   ByRef OptRecordXML As Boolean,
                                                   ByRef MyXML As MyXML_Result,
@@ -73,9 +73,9 @@ Partial Module MOD_Seismic
         ''' soil and hydrodynamic thrusts are stored on the stage.
         ''' </summary>
         Public Shared Sub Calculate_Seismic_PresBase(
-                                                  ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInformation, ByRef MyB As Boring, ByRef tempUserCode As General_SoilCode, ByVal IncludeOnlyHydrodynamicB As Boolean,
+                                                  ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInformation, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As General_SoilCode, ByVal IncludeOnlyHydrodynamicB As Boolean,
                                             ByRef tempECHO As String, ByVal PassSeismicToStageB As Boolean,
-                                                ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySoils As List(Of Soil),
+                                                ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySoils As List(Of Soil),
                                                 ByRef MySpaceS As String,
                                             ByRef OptRecordXML As Boolean, ByRef MyXML As MyXML_Result, ByRef MyScratch As ScratchWriter, ByRef P3 As Project3D_Deep)
             '=================================================
@@ -335,7 +335,7 @@ Partial Module MOD_Seismic
             End If
         End Sub
 
-        Public Shared Function Seismic_ReturnAverageKaAngle(ByRef MyN As Integer, ByRef ST As Stage,
+        Public Shared Function Seismic_ReturnAverageKaAngle(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage,
                                                  ByRef MyW As WallResults, ByVal DR_Side As Integer)
             Dim TL As Double = Max(Abs(Y_Surface(MyW.DXmax, ST) - (MyW.RES.Top - MyW.RES.L)), 0.1)
             Dim MaximumHeight As Double = MyW.RES.Top

@@ -9,7 +9,7 @@ Module MOD_SoilChanges
     ''' active at stage MyN. It returns Nothing for an empty list, and "" when nothing matches or
     ''' any step throws. The units are US customary unless MyU &gt;= 2.
     ''' </summary>
-    Public Function RETURN_SoilChangeString(ByRef SL As List(Of SOIL_CHANGE), ByRef nSoil As Integer, ByRef MyN As Integer, ByRef MyU As Integer, ByRef MySoils As List(Of Soil), ByRef iLayer As Integer, ByRef MyB As Boring, ByRef MyI As ProjectInformation) As String
+    Public Function RETURN_SoilChangeString(ByRef SL As List(Of SOIL_CHANGE), ByRef nSoil As Integer, ByRef MyN As Integer, ByRef MyU As Integer, ByRef MySoils As List(Of Soil), ByRef iLayer As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyI As ProjectInformation) As String
 
         If SL.Count = 0 Then Return vbNullString
 
@@ -580,7 +580,7 @@ Module MOD_SoilChanges
     ''' S / L and permeability by L. Angles, coefficients, the multiplier and drainage flags stay
     ''' unchanged. Example: VAR 0 with g = 0.5 turns 120 into 60.
     ''' </summary>
-    Public Sub ModifyUnits_SoilChange(ByRef S As SOIL_CHANGE, ByVal Utemp As UnitConversion, ByVal DoRound As Boolean)
+    Public Sub ModifyUnits_SoilChange(ByRef S As SOIL_CHANGE, ByVal Utemp As ModMain.UnitConversion, ByVal DoRound As Boolean)
         Dim AA As Double
 
         Select Case S.VAR

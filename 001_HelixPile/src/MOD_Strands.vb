@@ -1,14 +1,14 @@
 Module MOD_Strands
     Public SteelStrands As New List(Of SteelStrand)
     Public Class SteelStrand
-        Public R As Rebar
+        Public R As MOD_Concrete.Rebar
         Public MultStandards As New List(Of Integer)
         ''' <summary>
         ''' Ratio of effective to gross circular area. It holds this default only until a SetStrand
         ''' call stores the factor actually used.
         ''' </summary>
         Public AeffectPercent As Double = 0.767
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
             Call ModifyUnits_Rebar(R, U, DoRound)
         End Sub
         ''' <summary>

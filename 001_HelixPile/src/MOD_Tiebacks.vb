@@ -12,7 +12,7 @@ Module MOD_Tiebacks
     ''' duplicates and -1 entries. When no section has a tieback support, it returns False and Iused
     ''' is not cleaned.
     ''' </summary>
-    Public Function UsedTiebacksInAllDesignSections(ByRef DS() As DesignSection, ByRef Iused() As Integer) As Boolean
+    Public Function UsedTiebacksInAllDesignSections(ByRef DS() As MOD_DesignSection.DesignSection, ByRef Iused() As Integer) As Boolean
 
         Dim i, j As Integer
         Dim uTieback As Boolean
@@ -56,7 +56,7 @@ Module MOD_Tiebacks
     ''' Appends the index of every Type 0 support of DS, growing Iused by one per match; duplicates
     ''' are kept. Iused = Nothing starts a new array. Returns True if anything was added.
     ''' </summary>
-    Public Function UsedTiebacks(ByRef DS As DesignSection, ByRef Iused() As Integer) As Boolean
+    Public Function UsedTiebacks(ByRef DS As MOD_DesignSection.DesignSection, ByRef Iused() As Integer) As Boolean
 
         Dim i, j As Integer
         Dim T As Boolean
@@ -585,7 +585,7 @@ Module MOD_Tiebacks
         ''' the far end, then the strand as a thin line from the far end back to the head. Lengths
         ''' are projected by cos(Angle) and split into plan directions by THETArad.
         ''' </summary>
-        Public Sub DrawPlan_Tieback(ByRef g As System.Drawing.Graphics, ByRef MySP As Support, ByRef MyTB As Tieback, ByRef MyStage As Integer, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Ycoord As Double, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByRef Xcoord As Double, ByRef THETArad As Double)
+        Public Sub DrawPlan_Tieback(ByRef g As System.Drawing.Graphics, ByRef MySP As ModMain.Support, ByRef MyTB As Tieback, ByRef MyStage As Integer, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Ycoord As Double, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByRef Xcoord As Double, ByRef THETArad As Double)
 
             Dim p As New System.Drawing.Pen(Color.DimGray)
             Dim f As System.Drawing.Font
@@ -893,7 +893,7 @@ Module MOD_Tiebacks
         ''' tiebacks whose AllSTR is above 1.0. An exception ends the pass: tiebacks already
         ''' refreshed keep their new values, and later ones keep their old values.
         ''' </summary>
-        Public Sub RecheckTiebackCapacity(ByRef DS() As DesignSection)
+        Public Sub RecheckTiebackCapacity(ByRef DS() As MOD_DesignSection.DesignSection)
 
             Try
 
@@ -920,12 +920,12 @@ Module MOD_Tiebacks
         ''' the top displacement plus the free-length stretch matches dx within 2%. Only supports
         ''' with Type 0 are computed; any other type returns 0.
         ''' </summary>
-        Public Function Tieback_R(ByVal MyN As Integer, ByVal dx As Double, ByRef MyTB As Support, _
-                                    ByRef MyST As Stage, _
-                                    ByRef GWT As GroundWaterStageData, ByVal MyB As Boring, _
+        Public Function Tieback_R(ByVal MyN As Integer, ByVal dx As Double, ByRef MyTB As ModMain.Support, _
+                                    ByRef MyST As MOD_StageClass.Stage, _
+                                    ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                     ByVal nF As Integer, ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, _
-                                    ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, _
+                                    ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, _
                                     ByRef UseSlopeCodeB As Boolean, ByRef P3 As Project3D_Deep) As Double
 
             '*****************************************************************
@@ -1255,11 +1255,11 @@ Module MOD_Tiebacks
         ''' cohesion. A is converted from degrees.
         ''' </summary>
         Public Function tf_R(ByVal MyN As Integer, ByVal X As Double, ByVal Y As Double, ByVal A As Double, ByVal D As Double, _
-                                    ByRef MyST As Stage, _
-                                    ByRef GWT As GroundWaterStageData, ByVal MyB As Boring, _
+                                    ByRef MyST As MOD_StageClass.Stage, _
+                                    ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                     ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, _
-                                    ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef P3 As Project3D_Deep) As Double
+                                    ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef P3 As Project3D_Deep) As Double
 
             '*****************************************************************
             'Ultimate shaft resistance at a point
@@ -1316,12 +1316,12 @@ Module MOD_Tiebacks
         ''' the support is not Type 0; the Bond route does not check Type. The function name serves
         ''' as the running sum and starts at 0.
         ''' </summary>
-        Public Function Tieback_CAPG(ByVal MyN As Integer, ByRef MyTB As Support, _
-                                     ByRef MyST As Stage, _
-                                     ByRef GWT As GroundWaterStageData, ByVal MyB As Boring, _
+        Public Function Tieback_CAPG(ByVal MyN As Integer, ByRef MyTB As ModMain.Support, _
+                                     ByRef MyST As MOD_StageClass.Stage, _
+                                     ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                     ByVal nF As Integer, ByRef MyU As Integer, _
                                     ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, _
-                                     ByRef DS As DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, _
+                                     ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, _
                                      ByRef P3 As Project3D_Deep) As Double
 
             '*****************************************************************
@@ -1591,15 +1591,15 @@ Module MOD_Tiebacks
         ''' discarded; in the pressure route they stay zero. Node positions go to STRP.X and STRP.Z,
         ''' and STRP.Y is left zeroed.
         ''' </summary>
-        Public Function Tieback_CAPG(ByVal MyN As Integer, ByRef MyTB As Support, _
-                                                    ByRef MyST As Stage, _
-                                                    ByRef GWT As GroundWaterStageData, ByVal MyB As Boring, _
+        Public Function Tieback_CAPG(ByVal MyN As Integer, ByRef MyTB As ModMain.Support, _
+                                                    ByRef MyST As MOD_StageClass.Stage, _
+                                                    ByRef GWT As GroundWaterStageData, ByVal MyB As BoringHelpers.Boring, _
                                                    ByVal nF As Integer, ByRef MyU As Integer, _
                                                    ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, _
-                                                     ByRef DS As DesignSection, ByRef UseSoilBonds As Boolean, _
+                                                     ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, _
                                             ByRef UseCustomLineMode As Boolean, _
                                             ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, _
-                                                     ByRef STRP As StressPoint, _
+                                                     ByRef STRP As MOD_HelicalPileResults.StressPoint, _
                                                     ByRef P3 As Project3D_Deep) As Double
 
             '*****************************************************************

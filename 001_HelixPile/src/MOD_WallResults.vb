@@ -23,7 +23,7 @@ Module MOD_WallResults
         Public UseElPass As Boolean
         Public ELpass As Double
         Public DetectPath As MOD_NewDrawingFunctions.DetectionPath
-        Public GlobalXY As New List(Of NODE)
+        Public GlobalXY As New List(Of NodeTools.NODE)
         Public DFrictionType As Integer
         Public DFR As Double
         Public DFRP As Double
@@ -159,7 +159,7 @@ Module MOD_WallResults
         ''' Lengths scale by U.L and the tolerance by U.Dx, then are rounded to U.rL or U.rDx
         ''' digits. Calling this twice scales twice. CIRC_TOL must exist.
         ''' </summary>
-        Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
             Top *= U.L
             L *= U.L
             X *= U.L
@@ -590,7 +590,7 @@ Module MOD_WallResults
         ''' rises above 0. Example: with stage moments 50 and -30 and Fs = 1.5, Mpos = 45 and Mneg =
         ''' -75.
         ''' </summary>
-        Sub SetEnvelopeMoments(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef Mneg() As Double, ByRef Mpos() As Double, OptPerUnitLength As Boolean, ByRef OptSetUltimate As Boolean, ByRef DS As DesignSection)
+        Sub SetEnvelopeMoments(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef Mneg() As Double, ByRef Mpos() As Double, OptPerUnitLength As Boolean, ByRef OptSetUltimate As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
             Dim Fs As Double
             Dim iStart As Integer = 0, iFinish As Integer = RES.M.GetUpperBound(1)
             If iST2 >= 0 Then iFinish = iST2
@@ -620,7 +620,7 @@ Module MOD_WallResults
         ''' Envelope of the largest shear magnitude at either end of each element. It is sized from
         ''' the bounds of RES.M, so VI and VJ must have the same shape.
         ''' </summary>
-        Sub SetEnvelopeShears(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef Vshear() As Double, OptPerUnitLength As Boolean, ByRef OptSetUltimate As Boolean, ByRef DS As DesignSection)
+        Sub SetEnvelopeShears(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef Vshear() As Double, OptPerUnitLength As Boolean, ByRef OptSetUltimate As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
             Dim Fs As Double
             Dim iStart As Integer = 0, iFinish As Integer = RES.M.GetUpperBound(1)
             If iST2 >= 0 Then iFinish = iST2
@@ -648,7 +648,7 @@ Module MOD_WallResults
         ''' Row 0 holds the headers, and row k holds node k - 1. With no elevations, only the header
         ''' row is returned.
         ''' </summary>
-        Function GenerateEnvelopeCustomTable(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef MyI As ProjectInformation, OptPerUnitL As Boolean, OptGenUltimate As Boolean, ByRef DS As DesignSection) As String(,)
+        Function GenerateEnvelopeCustomTable(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef MyI As ProjectInformation, OptPerUnitL As Boolean, OptGenUltimate As Boolean, ByRef DS As MOD_DesignSection.DesignSection) As String(,)
             Dim Myelements As Integer = -1
             If RES.EL IsNot Nothing Then Myelements = RES.EL.GetUpperBound(0)
             Dim iTotRows As Integer = 1 + Myelements
@@ -1376,7 +1376,7 @@ hell_2:         SmoothingBoolean = False
         ''' 100 at xAxisRAD = 0 gives (100, 0). Nothing is returned when there are no elevations or
         ''' the sum is not positive.
         ''' </summary>
-        Function CalculateTotalForceXY(ByRef MyN As Integer, ByVal TYPE_SOIL_PRESSURE As Integer) As NODE
+        Function CalculateTotalForceXY(ByRef MyN As Integer, ByVal TYPE_SOIL_PRESSURE As Integer) As NodeTools.NODE
             If RES.EL Is Nothing Then Return Nothing
             Dim F, wA, wQ, wEq, wWave, F1, F2 As Double
             Dim EL As Integer

@@ -22,7 +22,7 @@ Partial Module MOD_WavePressures
         ''' <param name="tempUserCode">Soil code used for the wave factor.</param>
         ''' <param name="UseStandardFactor">Indicates whether a standard factor is used.</param>
         ''' <param name="StandardFactor">Standard factor used for amplification.</param>
-        Public Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef P As Helical_Pile, ByRef MyXML As MyXML_Result, ByRef Wres As WaveResult, AmplifyWavePressures As Boolean, ByRef tempUserCode As General_SoilCode, UseStandardFactor As Boolean, StandardFactor As Double)
+        Public Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P As Helical_Pile, ByRef MyXML As MyXML_Result, ByRef Wres As WaveResult, AmplifyWavePressures As Boolean, ByRef tempUserCode As General_SoilCode, UseStandardFactor As Boolean, StandardFactor As Double)
 
             ' With EnableQuayModule off the sub does nothing and leaves Wres and the report
             ' untouched.
@@ -207,7 +207,7 @@ Partial Module MOD_WavePressures
         ''' Returns the wave type on the left side: -1 = retreating, 1 = high, 0 = inactive.
         ''' </summary>
         ''' <param name="ST">The stage to which to apply.</param>
-        Public Function WaterTypeDirectionLeft(ByRef ST As Stage) As Integer
+        Public Function WaterTypeDirectionLeft(ByRef ST As MOD_StageClass.Stage) As Integer
             Select Case Side
                 ' In mode 0 the stage's DR_Side picks the direction: zero or negative gives high
                 ' pressures on the left, positive gives retreating ones; the right side always
@@ -236,7 +236,7 @@ Partial Module MOD_WavePressures
         ''' Returns the wave type on the right side: -1 = retreating, 1 = high, 0 = inactive.
         ''' </summary>
         ''' <param name="ST">The current stage.</param>
-        Public Function WaterTypeDirectionRight(ByVal ST As Stage) As Integer
+        Public Function WaterTypeDirectionRight(ByVal ST As MOD_StageClass.Stage) As Integer
             Select Case Side
                 Case 0 : Return If(ST.DR_Side <= 0, -1, 1)
                 Case 1 : Return 0 'Always right is non-active

@@ -3,7 +3,7 @@ Partial Module MOD_WavePressures
 
 
 
-        Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As Stage, ByRef DS As DesignSection, ByRef MyN As Integer, ByRef FT As Footing, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
+        Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef FT As MOD_Footings.Footing, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
                                         ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double, ByRef EL_3 As Double, ByRef MyXML As MyXML_Result, Method_Seaward As Integer,
                                         ByRef p2_bot_seaward As Double, ByRef PTFT As List(Of Node3D))
             MyXML.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")
@@ -95,7 +95,7 @@ Partial Module MOD_WavePressures
         ''' This overload takes the wall position from Wres.RES.x for both sides, not from footing
         ''' points. The right clamp comes from GetRightXLimit.
         ''' </summary>
-        Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As Stage, ByRef DS As DesignSection, ByRef MyN As Integer, ByRef Wres As WallResults, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
+        Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef Wres As WallResults, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
                                         ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double, ByRef EL_3 As Double, ByRef MyXML As MyXML_Result, Method_Seaward As Integer,
                                         ByRef p2_bot_seaward As Double, ByRef P3 As Project3D_Deep)
             MyXML.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")
@@ -233,7 +233,7 @@ Partial Module MOD_WavePressures
         ''' <summary>
         ''' Returns the flat top width of a berm next to the footing at xFT.
         ''' </summary>
-        Public Function Return_BermWidthTop(ByRef MyN As Integer, ByRef ST As Stage, ByRef MySide As Integer, ByRef xFT As Double) As Double
+        Public Function Return_BermWidthTop(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MySide As Integer, ByRef xFT As Double) As Double
             Dim HTop As Double
             Select Case MySide
                 Case -1
@@ -270,7 +270,7 @@ Partial Module MOD_WavePressures
         End Function
 
         '---------------------- BEACH FILL SECTION ---------------------------
-        Public Function Return_BermHeightAndBaseWidth(ByRef ST As Stage, ByRef MySide As Integer, ByRef Width As Double, ByRef Xtoe As Double, ByRef TopBermWidth As Double,
+        Public Function Return_BermHeightAndBaseWidth(ByRef ST As MOD_StageClass.Stage, ByRef MySide As Integer, ByRef Width As Double, ByRef Xtoe As Double, ByRef TopBermWidth As Double,
                                                       ByRef MyI As ProjectInformation, ByRef MyN As Integer, ByRef xFT As Double) As Double
             ' This is reset so the fixed-base and flat paths report no top width.
             TopBermWidth = 0
@@ -330,7 +330,7 @@ Partial Module MOD_WavePressures
         ''' Finds the beach toe on the MySide side of xFT and returns its X. The toe elevation comes
         ''' back through yTOE.
         ''' </summary>
-        Public Function ReturnToeLocationX(ByRef ST As Stage, ByRef MySide As Integer, ByRef yTOE As Double, ByRef MyI As ProjectInformation, ByRef xFT As Double) As Double
+        Public Function ReturnToeLocationX(ByRef ST As MOD_StageClass.Stage, ByRef MySide As Integer, ByRef yTOE As Double, ByRef MyI As ProjectInformation, ByRef xFT As Double) As Double
             Dim Xtoe As Double
             Dim SlopiDelta As Double
             Dim BermSlope As Double
@@ -395,7 +395,7 @@ Partial Module MOD_WavePressures
         ''' No return type is declared, so the angle comes back in radians as an Object. Side 2
         ''' turns the direction by pi. Every other side keeps the wave angle.
         ''' </summary>
-        Public Shared Function GetFlowDirection(ByRef ST As Stage)
+        Public Shared Function GetFlowDirection(ByRef ST As MOD_StageClass.Stage)
             Dim alpha As Double = RAD(ST.WaveSettings.AngleWaveDEG)
             Select Case ST.WaveSettings.Side
 

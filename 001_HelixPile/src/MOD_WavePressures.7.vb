@@ -15,7 +15,7 @@ Partial Module MOD_WavePressures
         ''' pressures and base pressure stored in Wres. If requested, it then scales them by the
         ''' design wave factor.
         ''' </summary>
-        Public Sub CalculateWavePressuresSideWalls(ByRef MyN As Integer, ByRef DS As DesignSection,
+        Public Sub CalculateWavePressuresSideWalls(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
                                                    ByRef MyXML As MyXML_Result, ByRef Wres As WallResults, ByRef P3 As Project3D_Deep,
                                                    AmplifyWavePressures As Boolean, ByRef tempUserCode As General_SoilCode, UseStandardFactor As Boolean, StandardFactor As Double)
 

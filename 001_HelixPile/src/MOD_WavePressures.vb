@@ -326,7 +326,7 @@ Partial Module MOD_WavePressures
         ''' so call it once per unit change. For example, with U.L = 2, Hs 3 becomes 6 and L 100
         ''' becomes 200.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByVal DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByVal DoRound As Boolean)
             Hdesign *= U.L
             H *= U.L
             ho *= U.L

@@ -684,7 +684,7 @@ Partial Module MODsoils
     ''' Every field is multiplied in place, so each call compounds. Apply U once per change of unit
     ''' system.
     ''' </summary>
-    Sub ModifyUnits_Soil(ByRef S As Soil, U As UnitConversion, DoRound As Boolean)
+    Sub ModifyUnits_Soil(ByRef S As Soil, U As ModMain.UnitConversion, DoRound As Boolean)
         S.c *= U.c
         S.Su *= U.c
         S.gd *= U.g

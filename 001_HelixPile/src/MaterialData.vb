@@ -76,7 +76,7 @@ Public Class Material
 
 
     End Function
-    Public Sub SetMDPE(ByRef Project As ProjectInfo2)
+    Public Sub SetMDPE(ByRef Project As ProjectInfoHelper.ProjectInfo2)
         [Type] = 0
         NAME = "MDPE"
         If Project.UnitSystem = 1 Then
@@ -118,7 +118,7 @@ Public Class Material
 
         TimePoints = TimePoint.GenereteTypicalTimeFrame(Math.Round(TemperaturePoints(0).Modulus * 0.4, 1))
     End Sub
-    Public Sub SetHDPE(ByRef Project As ProjectInfo2)
+    Public Sub SetHDPE(ByRef Project As ProjectInfoHelper.ProjectInfo2)
         [Type] = 1
         NAME = "HDPE"
         If Project.UnitSystem = 1 Then
@@ -159,7 +159,7 @@ Public Class Material
 
         TimePoints = TimePoint.GenereteTypicalTimeFrame(Math.Round(TemperaturePoints(0).Modulus * 0.4, 1))
     End Sub
-    Public Shared Function SetDefaultMaterials(ByRef Project As ProjectInfo2) As List(Of Material)
+    Public Shared Function SetDefaultMaterials(ByRef Project As ProjectInfoHelper.ProjectInfo2) As List(Of Material)
         Dim l As New List(Of Material)
         Dim m1 As New Material(True)
         m1.SetMDPE(Project)
@@ -430,7 +430,7 @@ Public Class MaterialPoint
         Return New MaterialPoint With {.TensileStrength = TensileStrength, .BendingStrength = BendingStrength, .ShearStrength = ShearStrength, .Temperature = Temperature, .Modulus = Modulus}
 
     End Function
-    Public Sub ModifyUnits(ByRef u As UnitConversion)
+    Public Sub ModifyUnits(ByRef u As UnitConversions.UnitConversion)
         TensileStrength *= u.DensityFactor
         BendingStrength *= u.DensityFactor
         ShearStrength *= u.DensityFactor

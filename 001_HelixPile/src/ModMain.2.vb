@@ -46,7 +46,7 @@ Partial Module ModMain
             SP(i).uBottom(n2) = SP(i).uBottom(n1)
         Next i
     End Sub
-    Public Sub CopyStage_Surfaces(ByRef ST1 As Stage, ByRef ST2 As Stage, ByRef CopyMethodsB As Boolean)
+    Public Sub CopyStage_Surfaces(ByRef ST1 As MOD_StageClass.Stage, ByRef ST2 As MOD_StageClass.Stage, ByRef CopyMethodsB As Boolean)
         Dim i, N As Integer
 
         N = ST1.SurfaceL.GetUpperBound(0)

@@ -12,7 +12,7 @@ Partial Module ModMain
 
 
 #Region "Unit Conversions"
-    Public Sub ModifyUnitsNew(ByVal MyU1 As Integer, ByVal MyU2 As Integer, ByRef UC() As UnitConversion, ByVal DoRound As Boolean, ByRef DS() As DesignSection, Optional AskWaterConvert As Boolean = True)
+    Public Sub ModifyUnitsNew(ByVal MyU1 As Integer, ByVal MyU2 As Integer, ByRef UC() As UnitConversion, ByVal DoRound As Boolean, ByRef DS() As MOD_DesignSection.DesignSection, Optional AskWaterConvert As Boolean = True)
 
 
         Dim U As UnitConversion = DetermineUnitConvertor(UC(MyU1), UC(MyU2))
@@ -364,7 +364,7 @@ Partial Module ModMain
     ''' Converts every stage in place. Lengths are rounded to fixed or U.r* decimals when DoRound is
     ''' set. DX_Clough and the EQ_U values are scaled but never rounded.
     ''' </summary>
-    Public Sub ModifyUnits_Stage(ByRef ST() As Stage, ByVal U As UnitConversion, ByVal DoRound As Boolean)
+    Public Sub ModifyUnits_Stage(ByRef ST() As MOD_StageClass.Stage, ByVal U As UnitConversion, ByVal DoRound As Boolean)
 
         Dim J, I As Integer
         Dim UB As Integer = ST.GetUpperBound(0)
@@ -432,7 +432,7 @@ Partial Module ModMain
 
 
     End Sub
-    Public Sub ModifyUnits_Tieback(ByRef S As Tieback, ByVal U As UnitConversion, ByVal DoRound As Boolean)
+    Public Sub ModifyUnits_Tieback(ByRef S As MOD_Tiebacks.Tieback, ByVal U As UnitConversion, ByVal DoRound As Boolean)
         S.Dfix *= U.Dx
         S.Dinternal *= U.Dx
         S.Dstrand *= U.Dx
@@ -484,7 +484,7 @@ Partial Module ModMain
     ''' Px, Pz and Z hold one entry per stage. Each array needs at least as many entries as DS has
     ''' stages, or indexing throws.
     ''' </summary>
-    Public Sub ModifyUnits_LineLoads(ByRef L As LineLoad, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As DesignSection)
+    Public Sub ModifyUnits_LineLoads(ByRef L As LineLoads.LineLoad, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
         Dim J As Integer
         Dim UB As Integer = DS.Stages.GetUpperBound(0)
         For J = 0 To UB
@@ -506,7 +506,7 @@ Partial Module ModMain
 
         End If
     End Sub
-    Public Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As DesignSection)
+    Public Sub ModifyUnits_GroundWater(ByRef GW As GroundWater, ByVal U As UnitConversion, ByVal DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
         Dim UB As Integer = DS.Stages.GetUpperBound(0)
         ' Only the unit weight is converted here. Stage water levels are scaled in
         ' ModifyUnits_Stage.
@@ -517,7 +517,7 @@ Partial Module ModMain
         End If
     End Sub
 
-    Public Sub ModifyUnits_Layers(ByRef L As Boring, ByVal U As UnitConversion, ByVal DoRound As Boolean)
+    Public Sub ModifyUnits_Layers(ByRef L As BoringHelpers.Boring, ByVal U As UnitConversion, ByVal DoRound As Boolean)
 
         Dim J, I As Integer
         Dim NL As Integer

@@ -31,7 +31,7 @@ Partial Module ModMain
     ''' reduction factors applied. At points above the ground surface the strength fields stay at
     ''' the zeros set below. FR, FRcv and FRpeak are in degrees unless UseRadians is set.
     ''' </summary>
-    Public Function SoilAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As Stage, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef SuTags As List(Of String)) As Soil
+    Public Function SoilAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef SuTags As List(Of String)) As Soil
         Dim TopSubLayer As Integer
         Dim L As Integer
         Dim MySoil As New Soil
@@ -168,7 +168,7 @@ Partial Module ModMain
     ''' Same strength rules as SoilAt_XYZ_BASE, but for a soil passed in rather than one found by
     ''' location. Su profiles are not applied here.
     ''' </summary>
-    Public Function SoilAt_Stage(ByRef MyST As Stage, ByRef MyB As Boring, ByRef tempUserCode As General_SoilCode, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef MySoil As Soil) As Soil
+    Public Function SoilAt_Stage(ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring, ByRef tempUserCode As General_SoilCode, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef MySoil As Soil) As Soil
         Dim MySoil_OUT As New Soil
         MySoil_OUT.c = 0
         MySoil_OUT.FR = 0
@@ -261,7 +261,7 @@ Partial Module ModMain
     ''' Returns -1 when Z is at or above the surface; SoilAt_XYZ_BASE instead accepts Z equal to the
     ''' surface. Below it, the last layer whose top EL is above Z is returned.
     ''' </summary>
-    Public Function LayerAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As Stage, ByRef MyB As Boring) As Integer
+    Public Function LayerAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring) As Integer
         Dim L As Integer
         Dim TopSubLayer As Integer
         Dim TopElev As Double
@@ -281,7 +281,7 @@ Partial Module ModMain
     ''' Returns the layer's LayerIndx, or -1 at or above the surface, using the same layer search as
     ''' LayerAt_XYZ_BASE.
     ''' </summary>
-    Public Function soilIDAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As Stage, ByRef MyB As Boring) As Integer
+    Public Function soilIDAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As MOD_StageClass.Stage, ByRef MyB As BoringHelpers.Boring) As Integer
         Dim L As Integer
         Dim TopSubLayer As Integer
         Dim TopElev As Double
@@ -338,7 +338,7 @@ Partial Module ModMain
     ''' Searches only when LookLeft is True; otherwise it returns False and leaves xi and yi
     ''' unchanged.
     ''' </summary>
-    Public Function Find_Line_StageIntersection(LookLeft As Boolean, ByRef X0 As Double, ByRef Y0 As Double, ByRef m As Double, ByRef ST As Stage, ByRef xi As Double, ByRef yi As Double) As Boolean
+    Public Function Find_Line_StageIntersection(LookLeft As Boolean, ByRef X0 As Double, ByRef Y0 As Double, ByRef m As Double, ByRef ST As MOD_StageClass.Stage, ByRef xi As Double, ByRef yi As Double) As Boolean
         Dim iSeg As Integer, mm As Integer
         Dim found As Boolean, xout As Double, yout As Double
         Dim X1 As Double, Y1 As Double, X2 As Double, Y2 As Double
@@ -853,7 +853,7 @@ Partial Module ModMain
     ''' Gives a scale so that the largest horizontal load spans 5% of the graph width and the
     ''' largest vertical load 10% of its height. The smaller scale is returned so both fit.
     ''' </summary>
-    Function DetermineLoadDrawingScale(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef MyG As GraphSetting, ByRef IncludeLineLoadsB As Boolean, ByRef IncludeStripLoadsB As Boolean) As Double
+    Function DetermineLoadDrawingScale(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyG As GraphSetting, ByRef IncludeLineLoadsB As Boolean, ByRef IncludeStripLoadsB As Boolean) As Double
         'get maximum load
         Dim Pmax As Double = 0, Pmin As Double = 0, Qmax As Double = 0, Qmin As Double = 0
         Dim i As Integer

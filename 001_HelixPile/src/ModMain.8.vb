@@ -12,7 +12,7 @@ Partial Module ModMain
     ''' it was, except for the two indices reset below and UseSprings. Unknown element names are
     ''' ignored. A repeated element overwrites the earlier value.
     ''' </summary>
-    Public Sub StageFromXML(ByRef xL As Xml.XmlNode, ByRef S As Stage)
+    Public Sub StageFromXML(ByRef xL As Xml.XmlNode, ByRef S As MOD_StageClass.Stage)
         '****************************************************************
         'Read the values of the stage from XML
         '****************************************************************

@@ -128,7 +128,7 @@ Partial Module ModMain
     Public Show_GlobalEnvelopes As Boolean
     Public Show_Soil_CF As Boolean
 
-    Public Codes() As DesignCode
+    Public Codes() As MOD_Concrete.DesignCode
     Public Concrete() As StructuralMaterial
     Public Steel() As StructuralMaterial
     Public RebarSteel() As StructuralMaterial
@@ -411,7 +411,7 @@ Partial Module ModMain
     ''' Each surcharge copies its own stage data, with MyN1 as the source stage and MyN2 as the
     ''' target. An empty list does nothing.
     ''' </summary>
-    Public Sub CopyStage_Surcharges(ByRef S As List(Of Surcharge), MyN1 As Integer, MyN2 As Integer)
+    Public Sub CopyStage_Surcharges(ByRef S As List(Of MOD_Surcharges.Surcharge), MyN1 As Integer, MyN2 As Integer)
         Dim i As Integer
         For i = 0 To S.Count - 1
             S(i).CopyStage(MyN1, MyN2)
@@ -422,7 +422,7 @@ Partial Module ModMain
     ''' Each line load keeps per-stage arrays indexed by stage number, so MyN1 and MyN2 must be
     ''' valid indices of every array. An empty array copies nothing.
     ''' </summary>
-    Public Sub CopyStage_LineLoads(ByRef L() As LineLoad, MyN1 As Integer, MyN2 As Integer)
+    Public Sub CopyStage_LineLoads(ByRef L() As LineLoads.LineLoad, MyN1 As Integer, MyN2 As Integer)
         Dim i As Integer
         For i = 0 To L.GetUpperBound(0)
             L(i).IsActive(MyN2) = L(i).IsActive(MyN1)
@@ -436,7 +436,7 @@ Partial Module ModMain
     ''' Copies analysis methods and options from stage ST1 to stage ST2. ST1 is the source and ST2
     ''' the target.
     ''' </summary>
-    Public Sub CopyStage_Methods(ByRef ST1 As Stage, ByRef ST2 As Stage, ByRef CopySoilCodeOptionsB As Boolean, ByRef CopyCustomPressuresB As Boolean, ByRef CopyCustomSlopeSurfaces As Boolean)
+    Public Sub CopyStage_Methods(ByRef ST1 As MOD_StageClass.Stage, ByRef ST2 As MOD_StageClass.Stage, ByRef CopySoilCodeOptionsB As Boolean, ByRef CopyCustomPressuresB As Boolean, ByRef CopyCustomSlopeSurfaces As Boolean)
 
         Dim i As Integer
 

@@ -7,7 +7,7 @@ Imports HelixPile.Mod_WallResults
 Partial Module MOD_Seismic
 Partial Public Class SeismicWallResultCalculator
 
-    Public Shared Sub CALC_EQ_Hydrodynamic(ByRef MyN As Integer, ByRef kFlag As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As Stage, ByRef GWT As GroundWater, ByRef MyI As MODprojectInfo.ProjectInformation, ByVal MyB As Boring, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef EQIw() As Double, ByRef EQJw() As Double, ByRef ModelFromWaterPressureB As Boolean, ByRef tempECHO As String, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef OptRecordXML As Boolean,
+    Public Shared Sub CALC_EQ_Hydrodynamic(ByRef MyN As Integer, ByRef kFlag As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As MODprojectInfo.ProjectInformation, ByVal MyB As BoringHelpers.Boring, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef EQIw() As Double, ByRef EQJw() As Double, ByRef ModelFromWaterPressureB As Boolean, ByRef tempECHO As String, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef OptRecordXML As Boolean,
                                                     ByRef MyXML As MyXML_Result,
                                                     ByRef P3 As Project3D_Deep)
         Dim i As Integer, Wtype As Double, rMINW As Double, AbsGW As Double, WresultsNDIR As Integer, Z As Double, ELw As Double
@@ -359,7 +359,7 @@ Continuation2:
 
  
     'Return the soil factors calculated with user-defined building code options
-    Public Shared Sub Seismic_BuildingCodeAx(ByRef MyW As WallResults, ByRef ST As Stage, ByRef MyU As Integer, ByRef nCode As Integer)
+    Public Shared Sub Seismic_BuildingCodeAx(ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef MyU As Integer, ByRef nCode As Integer)
 
         Try
 
@@ -387,7 +387,7 @@ Continuation2:
 
     End Sub
 
-    Public Shared Sub DM08_EQ_Italian(ByRef MyW As WallResults, ByRef MyST As Stage, ByRef MyU As Integer)
+    Public Shared Sub DM08_EQ_Italian(ByRef MyW As WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyU As Integer)
         'A research article from DURAND E AND MEZOUAR C
         'Earthquake Design of Gravity Wall Including Soil-Structure Interaction: #Case Study in Marrakech, 2009
         'this modification is appropriate for Moroccan Construction practices
@@ -430,7 +430,7 @@ Continuation2:
         MyST.EQ_az = Math.Round(MyST.EQ_az, 3)
 
     End Sub
-    Public Shared Function DM08_EQ_a(ByRef MyW As WallResults, ByRef ST As Stage, ByRef MyU As Integer, ByVal SoilType As String) As Double
+    Public Shared Function DM08_EQ_a(ByRef MyW As WallResults, ByRef ST As MOD_StageClass.Stage, ByRef MyU As Integer, ByVal SoilType As String) As Double
         'use soil type and wall height to determine 'a' coefficient
         Dim Hwall As Double 
         DM08_EQ_a = 1.0
@@ -554,7 +554,7 @@ Continuation2:
     End Function
 
     'Italian study suggest that only a=1, b=1 would appear as dry
-    Public Shared Function SeismicParatieDoNotUse(ByRef DS As DesignSection, ByRef MyB As Boring, ByRef SL As List (Of MODsoils.Soil)) As Boolean
+    Public Shared Function SeismicParatieDoNotUse(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyB As BoringHelpers.Boring, ByRef SL As List (Of MODsoils.Soil)) As Boolean
         'if brinch Hansen is used, and if a drainage layer is the soil...
         'use BrinchHansen coefficients and Mononobe-Okabe K - total
         'see SECTION 7.2.(9) from eurocode 7 part 1.
@@ -584,7 +584,7 @@ Continuation2:
     ByRef MyI As MODprojectInfo.ProjectInformation, ByRef IsSubmerged As Boolean, _
     ByRef MyPermeabilityCheck As Integer, ByVal BetaWall As Double, ByRef AlphaSurface As Double, _
     ByRef EQisVALID As Boolean, ByRef echo As String, ByRef tempSpace As String, ByRef OptRecordXML As Boolean,
-    ByRef MyXML As MyXML_Result, ByRef Winst As WallInstance, ByRef ST As Stage) As Double
+    ByRef MyXML As MyXML_Result, ByRef Winst As WallInstance, ByRef ST As MOD_StageClass.Stage) As Double
         Dim UsePerviousB As Boolean, _
             DeltaRAD As Double
 

@@ -454,7 +454,7 @@ Module OpenSeesOperator
         PrintLine(1, "")
     End Sub
 
-    Sub getDisplacements(url As String, ByRef stress As StressPoint, angle As Single)
+    Sub getDisplacements(url As String, ByRef stress As MOD_HelicalPileResults.StressPoint, angle As Single)
 
         Dim filename As String = url & "disp.txt"
         If My.Computer.FileSystem.FileExists(filename) = True Then
@@ -496,7 +496,7 @@ Module OpenSeesOperator
     ''' <summary>
     ''' Both branches yield Nothing; results reach the caller only through stress.
     ''' </summary>
-    Function getPYstress(url As String, ByRef stress As StressPoint, ByRef nodes As List(Of meshNodePY))
+    Function getPYstress(url As String, ByRef stress As MOD_HelicalPileResults.StressPoint, ByRef nodes As List(Of meshNodePY))
 
         ' This reader inserts its own "/" before the file name, while disp.txt and PushoverOut.out
         ' are appended directly to url.
@@ -526,7 +526,7 @@ Module OpenSeesOperator
 
     End Function
 
-    Function getPileStress(url As String, ByRef stress As StressPoint)
+    Function getPileStress(url As String, ByRef stress As MOD_HelicalPileResults.StressPoint)
 
         Dim filename As String = url & "/stressPile.txt"
         If My.Computer.FileSystem.FileExists(filename) = True Then
@@ -665,7 +665,7 @@ Module OpenSeesOperator
 
         End If
     End Sub
-    Sub getDisplacementsPilegroup(index As String, url As String, ByRef stress As StressPoint, angle As Single, Optional planangle As Single = 0)
+    Sub getDisplacementsPilegroup(index As String, url As String, ByRef stress As MOD_HelicalPileResults.StressPoint, angle As Single, Optional planangle As Single = 0)
 
         Dim filename As String = url & "disp" & index & ".txt"
         If My.Computer.FileSystem.FileExists(filename) = True Then
@@ -699,7 +699,7 @@ Module OpenSeesOperator
 
         End If
     End Sub
-    Sub getDisplacementsPilegroupEigen(index As String, ByRef eigenmode As Integer, url As String, ByRef stress As StressPoint, angle As Single, Optional planangle As Single = 0)
+    Sub getDisplacementsPilegroupEigen(index As String, ByRef eigenmode As Integer, url As String, ByRef stress As MOD_HelicalPileResults.StressPoint, angle As Single, Optional planangle As Single = 0)
 
         Dim filename As String = url & "eigen" & eigenmode & "pile" & index & ".txt"
         If My.Computer.FileSystem.FileExists(filename) = True Then
@@ -730,7 +730,7 @@ Module OpenSeesOperator
     End Sub
 
 
-    Sub getDisplacements3dsingle(url As String, ByRef stress As StressPoint, angle As Single)
+    Sub getDisplacements3dsingle(url As String, ByRef stress As MOD_HelicalPileResults.StressPoint, angle As Single)
 
         Dim filename As String = url & "disp.txt"
         If My.Computer.FileSystem.FileExists(filename) = True Then
@@ -764,7 +764,7 @@ Module OpenSeesOperator
         End If
     End Sub
 
-    Sub getDisplacements3dsingleDyna(url As String, ByRef tid As Integer, ByRef stress As StressPoint, angle As Single)
+    Sub getDisplacements3dsingleDyna(url As String, ByRef tid As Integer, ByRef stress As MOD_HelicalPileResults.StressPoint, angle As Single)
 
         Dim filename As String = url & "disp" & tid & ".txt"
         If My.Computer.FileSystem.FileExists(filename) = True Then
@@ -800,7 +800,7 @@ Module OpenSeesOperator
         End If
     End Sub
 
-    Sub getDisplacementsgroupDyna(url As String, ByRef pindex As String, ByRef tid As Integer, ByRef stress As StressPoint, angle As Single)
+    Sub getDisplacementsgroupDyna(url As String, ByRef pindex As String, ByRef tid As Integer, ByRef stress As MOD_HelicalPileResults.StressPoint, angle As Single)
 
         ' The file is disp{pindex}dyn{tid}.txt; tid also selects the PYpileRESDyn entry, which
         ' must already exist.
@@ -836,7 +836,7 @@ Module OpenSeesOperator
         End If
     End Sub
 
-    Function getPYstressPilegroup(index As String, url As String, ByRef stress As StressPoint, ByRef nodes As List(Of meshNodePY))
+    Function getPYstressPilegroup(index As String, url As String, ByRef stress As MOD_HelicalPileResults.StressPoint, ByRef nodes As List(Of meshNodePY))
 
         Dim filename As String = url & "/stressPY" & index & ".txt"
         If My.Computer.FileSystem.FileExists(filename) = True Then
@@ -870,7 +870,7 @@ Module OpenSeesOperator
 
     End Function
 
-    Function getPYstress3dsingle(url As String, ByRef stress As StressPoint, ByRef nodes As List(Of meshNodePY))
+    Function getPYstress3dsingle(url As String, ByRef stress As MOD_HelicalPileResults.StressPoint, ByRef nodes As List(Of meshNodePY))
 
         Dim filename As String = url & "/stressPY.txt"
         If My.Computer.FileSystem.FileExists(filename) = True Then
@@ -902,7 +902,7 @@ Module OpenSeesOperator
         End If
 
     End Function
-    Function getPYstress3dsingleDyna(url As String, ByRef t As Integer, ByRef stress As StressPoint, ByRef nodes As List(Of meshNodePY))
+    Function getPYstress3dsingleDyna(url As String, ByRef t As Integer, ByRef stress As MOD_HelicalPileResults.StressPoint, ByRef nodes As List(Of meshNodePY))
 
         Dim filename As String = url & "/stressPY" & t & ".txt"
         If My.Computer.FileSystem.FileExists(filename) = True Then
@@ -935,7 +935,7 @@ Module OpenSeesOperator
 
     End Function
 
-    Function getPYstressGroupDyna(url As String, ByRef pindex As String, ByRef t As Integer, ByRef stress As StressPoint, ByRef nodes As List(Of meshNodePY))
+    Function getPYstressGroupDyna(url As String, ByRef pindex As String, ByRef t As Integer, ByRef stress As MOD_HelicalPileResults.StressPoint, ByRef nodes As List(Of meshNodePY))
 
         ' The file is stressPY{pindex}dyn{t}.txt; t also selects the PYpileRESDyn entry, and row i
         ' needs a matching nodes(i).
@@ -969,7 +969,7 @@ Module OpenSeesOperator
         End If
     End Function
 
-    Function getPileStressPilegroup(index As String, url As String, ByRef stress As StressPoint)
+    Function getPileStressPilegroup(index As String, url As String, ByRef stress As MOD_HelicalPileResults.StressPoint)
 
         Dim filename As String = url & "/stressPile" & index & ".txt"
         If My.Computer.FileSystem.FileExists(filename) = True Then
@@ -1015,7 +1015,7 @@ Module OpenSeesOperator
 
     End Function
 
-    Function getPileStress3dsingle(url As String, ByRef stress As StressPoint)
+    Function getPileStress3dsingle(url As String, ByRef stress As MOD_HelicalPileResults.StressPoint)
 
         Dim filename As String = url & "/stressPile.txt"
         If My.Computer.FileSystem.FileExists(filename) = True Then

@@ -13,7 +13,7 @@ Partial Module PileAnalysisModule3
         Public UseOriginalPY As Boolean = True
         Public ExtraLoadValues As New List(Of Double)
 
-        Public Sub New(ByRef U As ProjectInfo2)
+        Public Sub New(ByRef U As ProjectInfoHelper.ProjectInfo2)
 
             AnalysisType = 0
             UsePYmultipliers = False
@@ -63,7 +63,7 @@ Partial Module PileAnalysisModule3
             End If
         End Sub
 
-        Public Sub SetDefaultPY(ByRef U As ProjectInfo2)
+        Public Sub SetDefaultPY(ByRef U As ProjectInfoHelper.ProjectInfo2)
             ReDim DX(BinaryResources.GetInt(20) - 1)
 
             If U.UnitSystem = 1 Then
@@ -84,7 +84,7 @@ Partial Module PileAnalysisModule3
         End Sub
 
 
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
             If DX IsNot Nothing Then
                 For i = 0 To DX.GetUpperBound(0)
                     DX(i) *= U.Dx

@@ -1,7 +1,7 @@
 Partial Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
-        Public Sub CalculatePcapOnStressPoints(ByRef Pile As StressPoint, ByVal StressEvaluations As List(Of Double), ByRef PileIndex As Integer, ByRef PrjInfo As CodeSet, ByRef TopWtr As ProjectInfo2, ByRef ClsStr As FractionBuilder, ByRef myHP As PileModel, ByRef theAnalysisPRefs As PileAnalysisSettings, ByRef NonHelicalPiles As ProjectModel)
+        Public Sub CalculatePcapOnStressPoints(ByRef Pile As PileResultCopier.StressPoint, ByVal StressEvaluations As List(Of Double), ByRef PileIndex As Integer, ByRef PrjInfo As CodeSet, ByRef TopWtr As EarthPressure.ProjectInfo2, ByRef ClsStr As FractionBuilder, ByRef myHP As CodeTables.PileModel, ByRef theAnalysisPRefs As PileAnalysisSettings, ByRef NonHelicalPiles As ProjectModel)
             For i = 1 To Pile.XCoord.GetUpperBound(0) - 1
 
                 Dim Nli As Integer = myHP.Sections.Count
@@ -51,7 +51,7 @@ Partial Module PileAnalysisModule4
 
 
         End Sub
-        Public Function IsConfinedInRock(ByRef Pile As StressPoint, ByVal S As Integer, ByVal E As Integer) As Boolean
+        Public Function IsConfinedInRock(ByRef Pile As PileResultCopier.StressPoint, ByVal S As Integer, ByVal E As Integer) As Boolean
             IsConfinedInRock = True
             For i = S To E
                 If Pile.SoilLayers(i).SoilType <> BinaryResources.GetInt(16) Then
@@ -61,7 +61,7 @@ Partial Module PileAnalysisModule4
             Next
         End Function
 
-        Public Function PerformSTRcheckMOBILIZED(ByRef Pile As StressPoint, ByRef theMaxOnly As Double) As Double
+        Public Function PerformSTRcheckMOBILIZED(ByRef Pile As PileResultCopier.StressPoint, ByRef theMaxOnly As Double) As Double
             PerformSTRcheckMOBILIZED = 0
             theMaxOnly = 0
             For i = 0 To Pile.PYpileRES.GetUpperBound(0)
@@ -79,7 +79,7 @@ Partial Module PileAnalysisModule4
             Next
         End Function
 
-        Public Sub AdjustStressPointsFromSPTrecord(ByVal GWTindex As Integer, ByRef BH As DesignSection, ByRef S As BoringRecord, ByRef TopW As SoilCodeSet, ByRef Pile As StressPoint, ByRef PileIndex As Integer, ByRef myHP As PileModel, ByRef theAnalysisPrefs As PileAnalysisSettings, ByRef PileSTR As PileAnalysis)
+        Public Sub AdjustStressPointsFromSPTrecord(ByVal GWTindex As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef S As SptAnalysis.BoringRecord, ByRef TopW As SoilCodeSet, ByRef Pile As PileResultCopier.StressPoint, ByRef PileIndex As Integer, ByRef myHP As CodeTables.PileModel, ByRef theAnalysisPrefs As PileAnalysisSettings, ByRef PileSTR As PileAnalysis)
 
             If theAnalysisPrefs.SoilFrictionFromSPT < 1 And theAnalysisPrefs.Soil_EstimateE_FromSPT = False And theAnalysisPrefs.Soil_EstimateSu_FromSPT = False Then Exit Sub
             Dim i As Integer
@@ -150,7 +150,7 @@ Partial Module PileAnalysisModule4
             End If
 
         End Sub
-        Public Sub AdjustStressPointsLateralAnalysisParameters(ByRef FirstActiveHelix As Integer, ByRef BH As DesignSection, ByRef S As BoringRecord, ByRef Pile As StressPoint, ByRef theAnalysisPrefs As PileAnalysisSettings)
+        Public Sub AdjustStressPointsLateralAnalysisParameters(ByRef FirstActiveHelix As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef S As SptAnalysis.BoringRecord, ByRef Pile As PileResultCopier.StressPoint, ByRef theAnalysisPrefs As PileAnalysisSettings)
 
             If theAnalysisPrefs.Multipliers.i = True Then
 
@@ -163,7 +163,7 @@ Partial Module PileAnalysisModule4
             End If
         End Sub
 
-        Public Sub AdjustStressPointsLateralAnalysisParametersDCP(ByRef FirstActiveHelix As Integer, ByRef BH As DesignSection, ByRef DCP1 As BoreholeData, ByRef Pile As StressPoint, ByRef theAnalysisPrefs As PileAnalysisSettings)
+        Public Sub AdjustStressPointsLateralAnalysisParametersDCP(ByRef FirstActiveHelix As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef DCP1 As SoilPileModels.BoreholeData, ByRef Pile As PileResultCopier.StressPoint, ByRef theAnalysisPrefs As PileAnalysisSettings)
 
             If theAnalysisPrefs.Multipliers.i = True Then
 
@@ -175,7 +175,7 @@ Partial Module PileAnalysisModule4
                 Next
             End If
         End Sub
-        Public Sub AdjustStressPointsFromCPTlog(ByVal GWTindex As Integer, ByRef BH As DesignSection, ByRef BHcpt As CptSounding, ByRef TopW As SoilCodeSet, ByRef Pile As StressPoint, ByRef PileIndex As Integer, ByRef myHP As PileModel, ByRef theAnalysisPrefs As PileAnalysisSettings, ByRef PileSTR As ProjectModel)
+        Public Sub AdjustStressPointsFromCPTlog(ByVal GWTindex As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef BHcpt As CptSounding, ByRef TopW As SoilCodeSet, ByRef Pile As PileResultCopier.StressPoint, ByRef PileIndex As Integer, ByRef myHP As CodeTables.PileModel, ByRef theAnalysisPrefs As PileAnalysisSettings, ByRef PileSTR As ProjectModel)
             Dim X As Integer
             Dim FirstActiveHelix As Integer = GWTindex
             For X = 0 To myHP.IsActive.GetUpperBound(0)
@@ -227,7 +227,7 @@ Partial Module PileAnalysisModule4
                 End If
             Next
         End Sub
-        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef HelixIndex As Integer, ByVal PileIndex As Integer, ByRef BH As DesignSection, ByRef BHcpt As CptSounding, ByRef TopW As SoilCodeSet, ByRef Pile As StressPoint, ByRef BucketBase As Double, ByRef myHP As PileModel, ByRef theAnalysisPrefs As PileAnalysisSettings, ByRef PileSTR As PileAnalysis, ByRef flgSkempton As Boolean, Optional ByVal AdjustFs As Boolean = False, Optional ByVal UseCapFc24 As Boolean = False)
+        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef HelixIndex As Integer, ByVal PileIndex As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef BHcpt As CptSounding, ByRef TopW As SoilCodeSet, ByRef Pile As PileResultCopier.StressPoint, ByRef BucketBase As Double, ByRef myHP As CodeTables.PileModel, ByRef theAnalysisPrefs As PileAnalysisSettings, ByRef PileSTR As PileAnalysis, ByRef flgSkempton As Boolean, Optional ByVal AdjustFs As Boolean = False, Optional ByVal UseCapFc24 As Boolean = False)
 
             Select Case HelixIndex
                 Case 1
@@ -249,7 +249,7 @@ Partial Module PileAnalysisModule4
         End Sub
 
 
-        Public Sub AdjustStressDesignShearCPT_LPCmethod(ByVal PileIndex As Integer, ByRef BH As DesignSection, ByRef BHcpt As CptSounding, ByRef TopW As SoilCodeSet, ByRef Pile As StressPoint)
+        Public Sub AdjustStressDesignShearCPT_LPCmethod(ByVal PileIndex As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef BHcpt As CptSounding, ByRef TopW As SoilCodeSet, ByRef Pile As PileResultCopier.StressPoint)
             Dim ClsLPC As New LpclPile
             Dim i As Integer
             For i = 0 To Pile.SoilLayers.GetUpperBound(0)
@@ -261,7 +261,7 @@ Partial Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_FHWA_GEC8method(ByVal PileIndex As Integer, ByRef BH As DesignSection, ByRef BHcpt As CptSounding, ByRef TopW As SoilCodeSet, ByRef Pile As StressPoint, ByRef BucketBase As Double)
+        Public Sub AdjustStressDesignShearCPT_FHWA_GEC8method(ByVal PileIndex As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef BHcpt As CptSounding, ByRef TopW As SoilCodeSet, ByRef Pile As PileResultCopier.StressPoint, ByRef BucketBase As Double)
             Dim ClsFHWA8 As New FhwaGec8Pile
             Dim i As Integer
             For i = 0 To Pile.SoilLayers.GetUpperBound(0)
@@ -272,7 +272,7 @@ Partial Module PileAnalysisModule4
             Next
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_EC7(ByVal PileIndex As Integer, ByRef BH As DesignSection, ByRef BHcpt As CptSounding, ByRef TopW As SoilCodeSet, ByRef Pile As StressPoint, ByRef BucketBase As Double, ByRef myHP As PileModel)
+        Public Sub AdjustStressDesignShearCPT_EC7(ByVal PileIndex As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef BHcpt As CptSounding, ByRef TopW As SoilCodeSet, ByRef Pile As PileResultCopier.StressPoint, ByRef BucketBase As Double, ByRef myHP As CodeTables.PileModel)
             Dim ClsEC7 As New PileCapacity
             Dim i As Integer
             For i = 0 To Pile.SoilLayers.GetUpperBound(0)
@@ -281,7 +281,7 @@ Partial Module PileAnalysisModule4
                 End If
             Next
         End Sub
-        Public Sub AdjustStressDesignShearCPT_LCPC_method(ByVal PileIndex As Integer, ByRef BH As DesignSection, ByRef BHcpt As CptSounding, ByRef TopW As SoilCodeSet, ByRef Pile As StressPoint, ByRef myHP As PileModel)
+        Public Sub AdjustStressDesignShearCPT_LCPC_method(ByVal PileIndex As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef BHcpt As CptSounding, ByRef TopW As SoilCodeSet, ByRef Pile As PileResultCopier.StressPoint, ByRef myHP As CodeTables.PileModel)
             Dim LCPCclass As New LcpcPile
             Dim i As Integer
             For i = 0 To Pile.SoilLayers.GetUpperBound(0)

@@ -2,8 +2,8 @@ Partial Module PileAnalysisModule4
 
     Partial Public Class PileAnalyzer
 
-        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListBearing(ByRef TargetPile As FootingPile,
-                                                                                ByRef Piles As List(Of FootingPile),
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListBearing(ByRef TargetPile As FootingModule.FootingPile,
+                                                                                ByRef Piles As List(Of FootingModule.FootingPile),
                                                                                 ByRef TargetPileIndex As Integer,
                                                                                 ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
                                                                                 ByRef oP As CountryLookup.ProjectModel) As Double
@@ -22,7 +22,7 @@ Partial Module PileAnalysisModule4
             End If
         End Function
 
-        Public Function GenerateAxialInteractionFactorForFootingPilesAtStage(ByRef ActiveFooting As Footing, ByRef stage As Integer, ByRef PileIndex As Integer,
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStage(ByRef ActiveFooting As FootingModule.Footing, ByRef stage As Integer, ByRef PileIndex As Integer,
                                                                              ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
                                                                              ByRef oP As CountryLookup.ProjectModel) As Double
             Dim StageIndex As Integer = Math.Min(ActiveFooting.IsActive.GetUpperBound(0), stage)
@@ -37,7 +37,7 @@ Partial Module PileAnalysisModule4
 
 
         Public Function GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(
-            ByRef ActiveFooting As Footing,
+            ByRef ActiveFooting As FootingModule.Footing,
             ByRef stage As Integer,
             ByRef PileIndex As Integer,
             ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
@@ -55,7 +55,7 @@ Partial Module PileAnalysisModule4
         End Function
 
 
-        Public Function GenerateAxialInteractionFactorsForFootingPiles(ByRef FootingPiles As List(Of FootingPile),
+        Public Function GenerateAxialInteractionFactorsForFootingPiles(ByRef FootingPiles As List(Of FootingModule.FootingPile),
                                                                        ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
                                                                        ByRef oP As CountryLookup.ProjectModel) As List(Of Double)
             Dim R As New List(Of Double)
@@ -67,7 +67,7 @@ Partial Module PileAnalysisModule4
             Return R
         End Function
 
-        Public Function CalculateAxialInteractionEffectBetweenPileAndPileList(ByRef TargetPile As CodeTables.PileModel, ByRef Piles As List(Of FootingPile), ByRef TargetPileIndex As Integer,
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileList(ByRef TargetPile As CodeTables.PileModel, ByRef Piles As List(Of FootingModule.FootingPile), ByRef TargetPileIndex As Integer,
                                                                               ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
                                                                               ByRef oP As CountryLookup.ProjectModel) As Double
             Dim R As Double = 1.0
@@ -89,7 +89,7 @@ Partial Module PileAnalysisModule4
         Public Function CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(
             ByRef Stage As Integer,
             ByRef RefPile As CodeTables.PileModel,
-            ByRef Piles As List(Of FootingPile),
+            ByRef Piles As List(Of FootingModule.FootingPile),
             ByRef TargetPileIndex As Integer,
             ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
             ByRef Boring As SummaryTableBuilder.DesignSection,
@@ -190,7 +190,7 @@ Partial Module PileAnalysisModule4
             Return 2748 * Math.Log(dn) + 1
         End Function
 
-        Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef PileThis As FootingPile, ByRef PileThat As FootingPile, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
+        Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef PileThis As FootingModule.FootingPile, ByRef PileThat As FootingModule.FootingPile, ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
                                                                                    ByRef oP As CountryLookup.ProjectModel) As Double
             Dim i_ As Integer = 0 'set it at first layer always due to performance penalty...
             If PileThis.Element.IsHelical = False Then i_ = PileThis.Element.oen.Sections.Count - 1
@@ -237,7 +237,7 @@ Partial Module PileAnalysisModule4
         End Function
 
         Public Function GenerateBearingInteractionListForFootingPilesAllStages(
-            ByRef ActiveFooting As Footing,
+            ByRef ActiveFooting As FootingModule.Footing,
             ByRef countXI As Integer,
             ByRef SoilDef As ProjectInfoHelper.ProjectInfo2,
             ByRef ActiveBId As Integer,
@@ -264,7 +264,7 @@ Partial Module PileAnalysisModule4
         End Function
 
         Public Function GenerateBearinglInteractionFactorForFootingPilesAtStage(
-            ByRef ActiveFooting As Footing,
+            ByRef ActiveFooting As FootingModule.Footing,
             ByRef stage As Integer,
             ByRef PileIndex As Integer,
             ByRef SoilDef As ProjectInfoHelper.ProjectInfo2) As Double
@@ -278,7 +278,7 @@ Partial Module PileAnalysisModule4
 
         End Function
 
-        Public Function CalculateBearingInteractionEffectBetweenPileAndPileList(ByRef TargetPile As CodeTables.PileModel, ByRef Piles As List(Of FootingPile), ByRef TargetPileIndex As Integer,
+        Public Function CalculateBearingInteractionEffectBetweenPileAndPileList(ByRef TargetPile As CodeTables.PileModel, ByRef Piles As List(Of FootingModule.FootingPile), ByRef TargetPileIndex As Integer,
                                                                                 ByRef SoilDef As ProjectInfoHelper.ProjectInfo2) As Double
             Dim R1 As Double = 1.0
             If Piles.Count <= 1 Then
@@ -346,7 +346,7 @@ Partial Module PileAnalysisModule4
 
 
         End Sub
-        Public Sub SetCriticalSummaryResults(ByRef Critical As DeformationPlotHelpers.AxialCapacityTotals, ByRef f2D As Footing)
+        Public Sub SetCriticalSummaryResults(ByRef Critical As DeformationPlotHelpers.AxialCapacityTotals, ByRef f2D As FootingModule.Footing)
             'Foundation slab results
             Critical = New DeformationPlotHelpers.AxialCapacityTotals
             For Each r1 In f2D.ShellCoordinators
@@ -409,7 +409,7 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Shared Function GetPileCapCriticalSummary(ByRef PileCaps As List(Of Footing)) As DeformationPlotHelpers.AxialCapacityTotals
+        Public Shared Function GetPileCapCriticalSummary(ByRef PileCaps As List(Of FootingModule.Footing)) As DeformationPlotHelpers.AxialCapacityTotals
             Dim R As DeformationPlotHelpers.AxialCapacityTotals = New DeformationPlotHelpers.AxialCapacityTotals
             For Each Footing In PileCaps
                 Dim F = Footing.RES.Summary
@@ -443,7 +443,7 @@ Partial Module PileAnalysisModule4
 
         End Function
 
-        Public Sub SummarizeCriticalLateralPileResultsFooting(ByRef Footing As Footing)
+        Public Sub SummarizeCriticalLateralPileResultsFooting(ByRef Footing As FootingModule.Footing)
             For Each Pile In Footing.Piles
                 Try
 
@@ -456,7 +456,7 @@ Partial Module PileAnalysisModule4
 
         End Sub
 
-        Public Sub SetFreeLengthForInternalPilesAuto(ByRef Stage As Integer, ByRef ActiveFooting As Footing, ByRef Boring As SummaryTableBuilder.DesignSection, ByRef Layers As List(Of EarthPressure.SoilLayer2), ByRef Series As LoadAnalysis.LoadSeries(), ByRef Dates As CountryLookup.ProjectModel)
+        Public Sub SetFreeLengthForInternalPilesAuto(ByRef Stage As Integer, ByRef ActiveFooting As FootingModule.Footing, ByRef Boring As SummaryTableBuilder.DesignSection, ByRef Layers As List(Of EarthPressure.SoilLayer2), ByRef Series As LoadAnalysis.LoadSeries(), ByRef Dates As CountryLookup.ProjectModel)
             Dim boolPointsOf As New List(Of Boolean)
             Dim d, d1, ilo As Double, arr As New List(Of Double)
             Dim oilopro As New SoilCodeDefaults.SoilCodeSet

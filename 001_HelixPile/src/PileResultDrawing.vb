@@ -2,7 +2,7 @@ Module PileResultDrawing
 
     Public SharedPlots As New TrackPlotSet
 
-    Public Sub PileResultTracks_DetectDraw(ByRef g As Graphics, ByRef pile As DesignSection, ByRef PileIndex As Int32, ByRef MX As Int32, ByRef MY As Int32)
+    Public Sub PileResultTracks_DetectDraw(ByRef g As Graphics, ByRef pile As SummaryTableBuilder.DesignSection, ByRef PileIndex As Int32, ByRef MX As Int32, ByRef MY As Int32)
         If pile.IsCalculated Then
             If pile.Stages(PileIndex).IsCalculated Then
                 If pile.Anchors3(0).IsActive(PileIndex) Then
@@ -276,7 +276,7 @@ Module PileResultDrawing
         End Sub
 
 
-        Public Sub DetectAndDrawPaths(ByRef g As Graphics, ByRef pane As Boolean(), ByRef mx As Int32, ByRef my As Int32, ByRef pile As DesignSection)
+        Public Sub DetectAndDrawPaths(ByRef g As Graphics, ByRef pane As Boolean(), ByRef mx As Int32, ByRef my As Int32, ByRef pile As SummaryTableBuilder.DesignSection)
 
             If pane(0) Then
                 If HorizontalShear.Geometry.IsDetected(mx, my) Then HorizontalShear.Geometry.Draw(g, Color.LightYellow)
@@ -325,7 +325,7 @@ Module PileResultDrawing
 
         End Sub
 
-        Public Sub DetectDrawValueTracker(ByRef g As Graphics, ByRef pane As Boolean(), ByRef mx As Int32, ByRef my As Int32, ByRef pile As DesignSection)
+        Public Sub DetectDrawValueTracker(ByRef g As Graphics, ByRef pane As Boolean(), ByRef mx As Int32, ByRef my As Int32, ByRef pile As SummaryTableBuilder.DesignSection)
 
             Dim indexer As Int32, MeasureSize As Int32 = BinaryResources.GetInt(21)
 
@@ -442,7 +442,7 @@ Module PileResultDrawing
 
         End Sub
 
-        Public Function IsDetected(ByRef pane As Boolean(), ByRef mx As Int32, ByRef my As Int32, ByRef pile As DesignSection) As Boolean
+        Public Function IsDetected(ByRef pane As Boolean(), ByRef mx As Int32, ByRef my As Int32, ByRef pile As SummaryTableBuilder.DesignSection) As Boolean
             If pane(0) Then
                 If Me.HorizontalShear.Geometry.IsDetected(mx, my) Then
                     Me.HorizontalShear.Geometry.IsEnabled = True

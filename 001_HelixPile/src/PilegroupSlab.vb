@@ -123,7 +123,7 @@ Friend Class PilegroupSlab
     ''' Builds one spring element per slab node from the raft curve scaled by that node's tributary
     ''' area; the slab mesh must exist first.
     ''' </summary>
-    Sub addraftproperties(pyraftComp As PYresponse, F As Footing, ByRef klat As Double)
+    Sub addraftproperties(pyraftComp As PYresponse, F As MOD_Footings.Footing, ByRef klat As Double)
         treatasraft = True
         includeraftLatRes = F.PileRaftLateralResMethod <> 0
         ''correct slab if to form raft properties

@@ -12,7 +12,7 @@ Module ProjectExportHelpers
         Private mDB As DeepExRefTypeDatabase
         Public Shared SkipSimpleSurfaces As Boolean = False
 
-        Private Shared Function MyI() As ProjectInfo2
+        Private Shared Function MyI() As ProjectInfoHelper.ProjectInfo2
             Return Project3D.GeneralInfo
         End Function
 

@@ -100,7 +100,7 @@ Module ProjectModels
         ''' <summary>
         ''' Copy summary information from the heavy (not filter) project data (with all methods, edits, etc)
         ''' </summary>
-        Public Sub GenerateSummarysFromGeoTest(ByRef project As ProjectTests, ByRef Borings As List(Of Boring), ByRef SPTs As List(Of BoringRecord), ByRef Cones As List(Of CptSounding), ByRef Details As ProjectInfo2, localProject As Boolean)
+        Public Sub GenerateSummarysFromGeoTest(ByRef project As ProjectTests, ByRef Borings As List(Of BoringHelpers.Boring), ByRef SPTs As List(Of SptAnalysis.BoringRecord), ByRef Cones As List(Of CptSounding), ByRef Details As ProjectInfoHelper.ProjectInfo2, localProject As Boolean)
             Me.Name = Details.Name
             Me.UnitSystem = Details.UnitSystem
             If localProject Then Me.ProjectID = Details.FileNumber

@@ -19,8 +19,8 @@ Module RedesignHelpers
         Public SLB_Increase As Boolean
         Public SLB_Smax As Double
         Public SLB_Smin As Double
-        Public SLB_MaxBar As Rebar
-        Public SLB_MinBar As Rebar
+        Public SLB_MaxBar As SlabDesign.Rebar
+        Public SLB_MinBar As SlabDesign.Rebar
 
         'Torkret
         Public TB_Lmax As Double
@@ -35,8 +35,8 @@ Module RedesignHelpers
 
 
         'Soldier Pile Walls
-        Public WL_MaxBar As Rebar
-        Public WL_MinBar As Rebar
+        Public WL_MaxBar As SlabDesign.Rebar
+        Public WL_MinBar As SlabDesign.Rebar
         Public WL_SP_KeepWithinLimits As Boolean
         Public WL_SP_Dplus As Double
         Public WL_SP_Dminus As Double
@@ -216,7 +216,7 @@ Module RedesignHelpers
         End Sub
     End Class
 
-    Public Sub Reset_RedesignParameters(ByRef a As RedesignSettings, ByVal ProjInfo As ProjectInfo2)
+    Public Sub Reset_RedesignParameters(ByRef a As RedesignSettings, ByVal ProjInfo As ProjectInfoHelper.ProjectInfo2)
         Select Case ProjInfo.UnitSystem
             Case UnitSystemEnum.CH_KN_M
                 a.STR_KeepSame = False
@@ -337,7 +337,7 @@ Module RedesignHelpers
 
     End Sub
 
-    Public Sub ModifyUnits_RedesignParameters(ByRef a As RedesignSettings, ByRef Cs_Active As UnitConversion, ByRef ConvertValues As Boolean)
+    Public Sub ModifyUnits_RedesignParameters(ByRef a As RedesignSettings, ByRef Cs_Active As ModMain.UnitConversion, ByRef ConvertValues As Boolean)
         a.STR_Dplus *= Cs_Active.Dx
         a.STR_Dminus *= Cs_Active.Dx
         a.STR_DPmax *= Cs_Active.Dx
@@ -379,7 +379,7 @@ Module RedesignHelpers
         a.Toe_DL *= Cs_Active.L
     End Sub
 
-    Public Sub RedesignToString(ByRef s As String, ByRef a As RedesignSettings, ByRef Vt As String, ByRef m As Double, ByRef ProjInfo As ProjectInfo2)
+    Public Sub RedesignToString(ByRef s As String, ByRef a As RedesignSettings, ByRef Vt As String, ByRef m As Double, ByRef ProjInfo As ProjectInfoHelper.ProjectInfo2)
         s += a.SLB_Dmax &
                     Vt & a.SLB_DS &
                     Vt & a.SLB_DSslab &
@@ -448,7 +448,7 @@ Module RedesignHelpers
             s += a.Toe_FS_Cantilever & Pana
         End If
     End Sub
-    Public Function StringToRedesign(ByRef s As String, ByRef i As Integer, ByRef a As RedesignSettings, ByRef Vt As String, ByRef m As Double, ByRef pi As ProjectInfo2) As Integer
+    Public Function StringToRedesign(ByRef s As String, ByRef i As Integer, ByRef a As RedesignSettings, ByRef Vt As String, ByRef m As Double, ByRef pi As ProjectInfoHelper.ProjectInfo2) As Integer
         Dim vv As String
         Dim N As Integer = s.Length - 1
         Dim y = i
@@ -575,7 +575,7 @@ Module RedesignHelpers
         Return y
     End Function
 
-    Public Sub RedesignSupport(ByRef DesignSections() As DesignSection, ByRef ActiveDS As Integer, ByRef SupportID As Integer, ByRef DoRedesignBasedOnCriticalM As Boolean, ByRef CritSectionString As String, ByRef DoWarn As Boolean, ByRef AllProjectInfo As ProjectModel, ByVal doAutoColumn As Boolean)
+    Public Sub RedesignSupport(ByRef DesignSections() As SummaryTableBuilder.DesignSection, ByRef ActiveDS As Integer, ByRef SupportID As Integer, ByRef DoRedesignBasedOnCriticalM As Boolean, ByRef CritSectionString As String, ByRef DoWarn As Boolean, ByRef AllProjectInfo As ProjectModel, ByVal doAutoColumn As Boolean)
         Dim msg As String = ""
         Dim snam As String = ""
         Dim MSGSelect As Integer
@@ -743,7 +743,7 @@ Module RedesignHelpers
 
     End Sub
 
-    Public Sub RedesignSupportSingleDS(ByRef ActiveSecondaryDataSection As DesignSection, ByRef SupportID As Integer, ByRef DoRedesignBasedOnCriticalM As Boolean, ByRef CritSectionString As String, ByRef DoWarn As Boolean, ByRef AllProjectInfo As ProjectModel, ByRef Tiebacks() As Tieback, ByRef Struts As List(Of StrutSection), ByRef ActiveDS As Integer, ByVal DoLessOptimization As Boolean)
+    Public Sub RedesignSupportSingleDS(ByRef ActiveSecondaryDataSection As SummaryTableBuilder.DesignSection, ByRef SupportID As Integer, ByRef DoRedesignBasedOnCriticalM As Boolean, ByRef CritSectionString As String, ByRef DoWarn As Boolean, ByRef AllProjectInfo As ProjectModel, ByRef Tiebacks() As Calculations.Tieback, ByRef Struts As List(Of StrutSection), ByRef ActiveDS As Integer, ByVal DoLessOptimization As Boolean)
         Dim SupportType As Integer = ActiveSecondaryDataSection.Supports2(SupportID).Type
         Dim MSGSelect As Integer
         Dim SID_Display As Integer = SupportID
@@ -907,11 +907,11 @@ Module RedesignHelpers
             CritSectionString &= RedesignMessage
         End If
     End Sub
-    Public Sub Redesign_Wall_DetCriticalFull(ByRef PARAM_R As WallSolver, ByRef SF As DesignSection, ByRef rMe As Double(), ByRef rM As Double(), ByRef rPe As Double(), ByRef rP As Double(), ByRef rBL As Integer(), ByRef rBLe As Integer(), ByRef rBST As Integer(), ByRef rBSTe As Integer(), ByRef rSL As Integer(), ByRef rStepIndex As Integer, ByRef CurrentWall As Wall, ByRef MyGeneralInfo As ProjectInfo2)
+    Public Sub Redesign_Wall_DetCriticalFull(ByRef PARAM_R As WallSolver, ByRef SF As SummaryTableBuilder.DesignSection, ByRef rMe As Double(), ByRef rM As Double(), ByRef rPe As Double(), ByRef rP As Double(), ByRef rBL As Integer(), ByRef rBLe As Integer(), ByRef rBST As Integer(), ByRef rBSTe As Integer(), ByRef rSL As Integer(), ByRef rStepIndex As Integer, ByRef CurrentWall As Wall, ByRef MyGeneralInfo As ProjectInfoHelper.ProjectInfo2)
         Redesign_Wall_DetCriticalFull(PARAM_R, SF.Walls(rStepIndex).S, rMe, rM, rPe, rP, rBL, rBLe, rBST, rBSTe, rSL, CurrentWall, MyGeneralInfo)
     End Sub
 
-    Public Sub Redesign_Wall_DetCriticalFull(ByRef PARAM_R As WallSolver, ByRef SE As List(Of StageSettings), ByRef rMe As Double(), ByRef rM As Double(), ByRef rPe As Double(), ByRef rP As Double(), ByRef rBL As Integer(), ByRef rBLe As Integer(), ByRef rBST As Integer(), ByRef rBSTe As Integer(), ByRef rSL As Integer(), ByRef CurrentWall As Wall, ByRef MyGeneralInfo As ProjectInfo2)
+    Public Sub Redesign_Wall_DetCriticalFull(ByRef PARAM_R As WallSolver, ByRef SE As List(Of StageSettings), ByRef rMe As Double(), ByRef rM As Double(), ByRef rPe As Double(), ByRef rP As Double(), ByRef rBL As Integer(), ByRef rBLe As Integer(), ByRef rBST As Integer(), ByRef rBSTe As Integer(), ByRef rSL As Integer(), ByRef CurrentWall As Wall, ByRef MyGeneralInfo As ProjectInfoHelper.ProjectInfo2)
         Dim u, v, w As Integer
         Dim NumOfSegments As Integer = 0
 
@@ -1035,7 +1035,7 @@ Module RedesignHelpers
         Next u
     End Sub
 
-    Public Sub Redesign_All_Supports(ByRef s As DesignSection, ByRef ab As RedesignSettings, ByRef ActiveDS As Integer, ByRef LogString As String, ByRef AllProjectInfo As ProjectModel, ByVal doAutoColumn As Boolean)
+    Public Sub Redesign_All_Supports(ByRef s As SummaryTableBuilder.DesignSection, ByRef ab As RedesignSettings, ByRef ActiveDS As Integer, ByRef LogString As String, ByRef AllProjectInfo As ProjectModel, ByVal doAutoColumn As Boolean)
         Dim rStageIndex(), rDesignSectionIndex() As Integer
         Dim rMessage As String = ""
 
@@ -1100,7 +1100,7 @@ L0:
         Next uu
 
     End Sub
-    Public Sub Redesign_All_SupportsChangeSections(ByRef s As DesignSection, ByRef ab As RedesignSettings, ByRef ActiveDS As Integer, ByRef LogString As String, ByRef AllProjectInfo As ProjectModel, ByRef Tiebacks() As Tieback, ByRef Struts As List(Of StrutSection), ByVal DoLessOptimization As Boolean)
+    Public Sub Redesign_All_SupportsChangeSections(ByRef s As SummaryTableBuilder.DesignSection, ByRef ab As RedesignSettings, ByRef ActiveDS As Integer, ByRef LogString As String, ByRef AllProjectInfo As ProjectModel, ByRef Tiebacks() As Calculations.Tieback, ByRef Struts As List(Of StrutSection), ByVal DoLessOptimization As Boolean)
         Dim rMessage As String
         Dim rStageIndex() As Integer
 
@@ -1164,7 +1164,7 @@ L0:
         Next uu
 
     End Sub
-    Public Sub Redesign_WallShearReinforcement(ByRef s() As DesignSection, ByVal SectionIndex As Integer, ByRef StepIndex As Integer, ByRef DoRedesignBasedOnCriticalM As Boolean, ByRef RedesignMessage As String, ByRef AllProjectInfo As ProjectModel)
+    Public Sub Redesign_WallShearReinforcement(ByRef s() As SummaryTableBuilder.DesignSection, ByVal SectionIndex As Integer, ByRef StepIndex As Integer, ByRef DoRedesignBasedOnCriticalM As Boolean, ByRef RedesignMessage As String, ByRef AllProjectInfo As ProjectModel)
         Dim rBL(), rST() As Integer
         Dim rOK() As Boolean
         Dim rM1 As Double
@@ -1202,7 +1202,7 @@ L0:
 
     End Sub
 
-    Public Sub Redesign_WallShearReinforcement(ByRef bi As [Wall], ByRef ProjInfo As ProjectInfo2, ByRef CurrentSection As DesignSection, ByRef StageIndex As Integer, ByRef RedesignMessage As String, ByRef wL As WallSolver, ByRef AllProjectInfo As ProjectModel)
+    Public Sub Redesign_WallShearReinforcement(ByRef bi As [Wall], ByRef ProjInfo As ProjectInfoHelper.ProjectInfo2, ByRef CurrentSection As SummaryTableBuilder.DesignSection, ByRef StageIndex As Integer, ByRef RedesignMessage As String, ByRef wL As WallSolver, ByRef AllProjectInfo As ProjectModel)
         Dim DoRedesignShear As Boolean = False
         Select Case bi.WallType
             Case WallEnum.CompositeWall, WallEnum.RCWall, WallEnum.SheetPile 'Not SoilNails

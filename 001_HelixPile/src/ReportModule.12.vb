@@ -198,7 +198,7 @@ Partial Module ReportModule
 
         End Function
 
-        Public Shared Function PileSectionData(ByRef aSection As PileModel, ByRef bSpiral As Boolean) _
+        Public Shared Function PileSectionData(ByRef aSection As CodeTables.PileModel, ByRef bSpiral As Boolean) _
             As DevExpress.XtraReports.UI.XtraReport
 
 

@@ -141,7 +141,7 @@ Partial Module Reports
         ''' <param name="DS">Design section</param>
         ''' <param name="dsIndex">Design section index</param>
         ''' <param name="iH">Support index</param>
-        Public Shared Function LoadGroupData(ByRef DS As DesignSection, ByVal dsIndex As Integer, ByRef iH As Integer) As XtraReport
+        Public Shared Function LoadGroupData(ByRef DS As MOD_DesignSection.DesignSection, ByVal dsIndex As Integer, ByRef iH As Integer) As XtraReport
 
             Dim myRep As New XtraReportBuilder
 

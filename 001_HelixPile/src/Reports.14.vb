@@ -118,7 +118,7 @@ Partial Module Reports
         ''' Settlement results come from the first support only: one criteria summary, then one
         ''' subreport per stage.
         ''' </summary>
-        Public Shared Function InsertPYresponse(ByRef DS As DesignSection) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function InsertPYresponse(ByRef DS As MOD_DesignSection.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
 
                 If DS.Supports IsNot Nothing Then
@@ -139,7 +139,7 @@ Partial Module Reports
         End Function
 
 
-        Private Shared Function InsertPYcriteriaSummary(ByRef sp As Pile, ByRef DS As DesignSection) As DevExpress.XtraReports.UI.XtraReport
+        Private Shared Function InsertPYcriteriaSummary(ByRef sp As Pile, ByRef DS As MOD_DesignSection.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim flag As Boolean
 
@@ -174,7 +174,7 @@ Partial Module Reports
             End Try
         End Function
 
-        Private Shared Function InsertPYresponse(ByRef sp As Pile, index As Integer, ByRef DS As DesignSection, MyN As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Private Shared Function InsertPYresponse(ByRef sp As Pile, index As Integer, ByRef DS As MOD_DesignSection.DesignSection, MyN As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
                 ' A stage without settlement analysis throws here and yields Nothing for that
                 ' stage.
@@ -262,7 +262,7 @@ Partial Module Reports
         End Function
 
 
-        Public Shared Function InsertPileStageEquationsCritical(ByRef DS As DesignSection) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function InsertPileStageEquationsCritical(ByRef DS As MOD_DesignSection.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim rb As New XtraReportBuilder
                 Dim sp As Pile

@@ -197,7 +197,7 @@ Partial Module Reports
 #End Region
 
 #Region "LineLoads"
-        Private Shared Function lineLoadReport(ByRef load As LineLoad, index As Integer) As XtraReport
+        Private Shared Function lineLoadReport(ByRef load As LineLoads.LineLoad, index As Integer) As XtraReport
             Try
 
                 Dim rep = New XtraReport()
@@ -325,7 +325,7 @@ Partial Module Reports
 #End Region
 
 #Region "surcharge"
-        Private Shared Function surchargeReport(ByRef load As Surcharge, index As Integer) As XtraReport
+        Private Shared Function surchargeReport(ByRef load As MOD_Surcharges.Surcharge, index As Integer) As XtraReport
             Try
 
                 Dim rep = New XtraReport()

@@ -24,7 +24,7 @@ Partial Module SectionModule
         'define parects position
         Public Const FirstLayer As Integer = 1, ModeTwo As Integer = 2
 
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             ElasticModulus *= U.E
             MomentOfInertiaX *= U.SecondMoment
             InertiaY *= U.SecondMoment
@@ -102,7 +102,7 @@ Partial Module SectionModule
             Prestress.ModifyUnits(U, DoRound)
         End Sub
 
-        Public Sub ModifyUnits_ReinforcementSet(ByRef RS As RebarGroup, ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits_ReinforcementSet(ByRef RS As RebarGroup, ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             SlabDesign.ModifyUnits_Rebar(RS.Bar, U, DoRound)
             RS.SteelArea *= U.CrossSectionArea
             RS.CentreCoord *= U.D
@@ -114,7 +114,7 @@ Partial Module SectionModule
             End If
 
         End Sub
-        Public Sub ModifyUnits_ReinforcementSet(ByRef RS As RebarGroup(), ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits_ReinforcementSet(ByRef RS As RebarGroup(), ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             If RS Is Nothing Then Exit Sub
             Dim j As Integer
             For j = 0 To RS.GetUpperBound(0)
@@ -122,7 +122,7 @@ Partial Module SectionModule
             Next
         End Sub
 
-        Public Sub ModifyUnits_SteelPositioned(ByRef Beam As PositionedSteelBeam, ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits_SteelPositioned(ByRef Beam As PositionedSteelBeam, ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             Beam.CentroidX *= U.D
             Beam.CentroidY *= U.D
             If DoRound Then

@@ -12,7 +12,7 @@ Module SegmentGeometry
         Public CopeTopL As Cope
         Public CopeTopR As Cope
         Public CopeBottomR As Cope
-        Public Outline As New Generic.List(Of DataPoint)
+        Public Outline As New Generic.List(Of GraphDrawing2.DataPoint)
 
         Public Function Clone() As SegmentBlock
             Dim n As New SegmentBlock
@@ -44,7 +44,7 @@ Module SegmentGeometry
         End Sub
 
 
-        Public Sub SetCoordinates(ByRef X0 As Double, ByRef Y0 As Double, ByRef gamma As Double, ByRef u As ProjectInfo2)
+        Public Sub SetCoordinates(ByRef X0 As Double, ByRef Y0 As Double, ByRef gamma As Double, ByRef u As ProjectInfoHelper.ProjectInfo2)
             Me.Outline.Clear()
 
             'start with lower left corner
@@ -91,7 +91,7 @@ Module SegmentGeometry
 
         End Sub
 
-        Public Function GenerateLeftSidePTS(ByRef X0 As Double, ByRef Y0 As Double, ByRef u As ProjectInfo2) As Generic.List(Of DataPoint)
+        Public Function GenerateLeftSidePTS(ByRef X0 As Double, ByRef Y0 As Double, ByRef u As ProjectInfoHelper.ProjectInfo2) As Generic.List(Of GraphDrawing2.DataPoint)
             Dim rtn As New Generic.List(Of DataPoint)
 
             'start with lower left corner
@@ -112,7 +112,7 @@ Module SegmentGeometry
 
             Return rtn
         End Function
-        Public Function GenerateRigthSidePTS(ByRef X0 As Double, ByRef Y0 As Double, ByRef u As ProjectInfo2) As Generic.List(Of DataPoint)
+        Public Function GenerateRigthSidePTS(ByRef X0 As Double, ByRef Y0 As Double, ByRef u As ProjectInfoHelper.ProjectInfo2) As Generic.List(Of GraphDrawing2.DataPoint)
             Dim rtn As New Generic.List(Of DataPoint)
 
             'go to top right corner
@@ -138,7 +138,7 @@ Module SegmentGeometry
             GeometryHelpers.Rotate_Coordinates(Me.Outline, X0, Y0, gamma)
         End Sub
 
-        Public Shared Sub PositionBlockList(ByRef Cpns As Generic.List(Of SegmentBlock), ByRef X0 As Double, ByRef Y0 As Double, ByRef gamma As Double, ByRef u As ProjectInfo2)
+        Public Shared Sub PositionBlockList(ByRef Cpns As Generic.List(Of SegmentBlock), ByRef X0 As Double, ByRef Y0 As Double, ByRef gamma As Double, ByRef u As ProjectInfoHelper.ProjectInfo2)
             Dim Y = Y0
             Dim x = X0
             Dim cnt = 1
@@ -260,7 +260,7 @@ Module SegmentGeometry
             Next
 
         End Sub
-        Public Sub ModifyUnits(ByRef u As UnitConversion, ByVal DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef u As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
             'scale the geometry to the given units
 
             Me.Height *= u.L
@@ -303,7 +303,7 @@ Module SegmentGeometry
 
 
         End Sub
-        Sub ModifyUnitsCope(ByRef c As Cope, ByRef u As UnitConversion, ByVal DoRound As Boolean)
+        Sub ModifyUnitsCope(ByRef c As Cope, ByRef u As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
             c.VerticalCut *= u.Dx
             c.HorizontalCut *= u.Dx
             If DoRound Then
@@ -313,7 +313,7 @@ Module SegmentGeometry
         End Sub
 
 
-        Public Shared Function AssemblePointsFromStack(ByRef cl As Generic.List(Of SegmentBlock), ByRef x As Double, ByRef y As Double, ByRef gamma As Double, ByRef u As ProjectInfo2, ByRef SurfEL As Double) As Generic.List(Of DataPoint)
+        Public Shared Function AssemblePointsFromStack(ByRef cl As Generic.List(Of SegmentBlock), ByRef x As Double, ByRef y As Double, ByRef gamma As Double, ByRef u As ProjectInfoHelper.ProjectInfo2, ByRef SurfEL As Double) As Generic.List(Of GraphDrawing2.DataPoint)
             'Assemble Points from the collection of blocks
 
             If cl.Count = 0 Then Return Nothing
@@ -373,7 +373,7 @@ Module SegmentGeometry
             Return rtn
         End Function
 
-        Public Shared Sub PassPointElev(ByRef p As DataPoint, ByRef SurfEL As Double)
+        Public Shared Sub PassPointElev(ByRef p As GraphDrawing2.DataPoint, ByRef SurfEL As Double)
             p.Y = SurfEL
         End Sub
 
@@ -387,7 +387,7 @@ Module SegmentGeometry
         End Function
 
         Public Shared Function WeightAndCentroid(ByRef cp As Generic.List(Of SegmentBlock), ByRef Xc As Double,
-                                                 ByRef Ycb As Double, ByRef u As ProjectInfo2) As Double
+                                                 ByRef Ycb As Double, ByRef u As ProjectInfoHelper.ProjectInfo2) As Double
 
 
             Dim SumddWidth As Double

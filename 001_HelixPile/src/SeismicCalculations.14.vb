@@ -4,7 +4,7 @@ Partial Module SeismicCalculations
     Partial Public Class EquilibriumSolver
 
 
-        Public Shared Sub EQ_DistributeTrapezoid(ByRef W As StageSettings, ByRef Solver As WallSolver, ByRef i As Integer, ByRef P As Double, ByRef B As Double, ByRef EndNd As Integer, ByRef LimitNd As Integer, ByRef S As String, ByRef BC As String, ByRef QArray As Double(), ByRef R0Array As Double(), ByRef UserUnit As ProjectInfo2, ByRef AddSummary As Boolean, ByRef BearingSummaryReport As FractionBuilder)
+        Public Shared Sub EQ_DistributeTrapezoid(ByRef W As StageSettings, ByRef Solver As WallSolver, ByRef i As Integer, ByRef P As Double, ByRef B As Double, ByRef EndNd As Integer, ByRef LimitNd As Integer, ByRef S As String, ByRef BC As String, ByRef QArray As Double(), ByRef R0Array As Double(), ByRef UserUnit As ProjectInfoHelper.ProjectInfo2, ByRef AddSummary As Boolean, ByRef BearingSummaryReport As FractionBuilder)
             Dim n As Integer, j As Integer
             Dim Q As Double, Qi As Double
             If Not W.EQ_UseCustomTrapezoid Then

@@ -2,7 +2,7 @@ Partial Module SettlementFitting
 
     Partial Public Class SettlementFitness
 
-        Private Shared Function CalculatePlungingFitnessWithPlateau(ByVal sls As List(Of DataPoint), ByVal uls As List(Of DataPoint), ByVal pile As PlateauResult, ByVal Quls As Double, ByVal Qsls As Double, ByVal plateauSteps As List(Of Double), Optional ByVal cappingAssumeRigidPercent As Double = 0.2, Optional ByVal cappingRigid As Boolean = True) As FitnessResult
+        Private Shared Function CalculatePlungingFitnessWithPlateau(ByVal sls As List(Of GraphDrawing2.DataPoint), ByVal uls As List(Of GraphDrawing2.DataPoint), ByVal pile As PlateauResult, ByVal Quls As Double, ByVal Qsls As Double, ByVal plateauSteps As List(Of Double), Optional ByVal cappingAssumeRigidPercent As Double = 0.2, Optional ByVal cappingRigid As Boolean = True) As FitnessResult
 
             Dim fit As New FitnessResult()
             fit.IsCompleted = BinaryResources.GetInt(0) <> 0

@@ -8,7 +8,7 @@ Partial Module SettlementFitting
         ''' - Su (undrained strength): Always mutated in Ground-Only (no penalty for increase)
         ''' - Bond (shaft resistance): Always mutated in Ground-Only (no penalty for increase)
         ''' </summary>
-        Private Sub MutateStrengthOnly(ByVal solutions As List(Of SoilLayer2), ByVal ntvdic As Boring, ByVal FEMmodel As DesignSection, ByVal targetLayerID As Integer, ByVal rng As Random, ByVal mutationRate As Double, isGroundOnly As Boolean, Optional ByVal layersWithConstraint As List(Of Integer) = Nothing, Optional ByVal epsilon As Double = 0.1)
+        Private Sub MutateStrengthOnly(ByVal solutions As List(Of EarthPressure.SoilLayer2), ByVal ntvdic As BoringHelpers.Boring, ByVal FEMmodel As SummaryTableBuilder.DesignSection, ByVal targetLayerID As Integer, ByVal rng As Random, ByVal mutationRate As Double, isGroundOnly As Boolean, Optional ByVal layersWithConstraint As List(Of Integer) = Nothing, Optional ByVal epsilon As Double = 0.1)
 
             '  Mutate the strength parameters (FR, c) for Sand/Clay/Glacial Till/Marl/Chalk and Su and Boundary(Bond) based on the specified layerID.
             ' Adaptive scale factors based on epsilon (finer mutation as epsilon decreases)
@@ -195,7 +195,7 @@ Partial Module SettlementFitting
         ''' - E: Always mutated
         ''' - m: Mutated with a chance scaled from the mutation rate
         ''' </summary>
-        Private Sub MutateStiffnessOnly(ByVal solutions As List(Of SoilLayer2), ByVal ntvdic As Boring, ByVal FEMmodel As DesignSection, ByVal targetLayerID As Integer, ByVal rng As Random, ByVal mutationRate As Double, Optional ByVal layersWithConstraint As List(Of Integer) = Nothing)
+        Private Sub MutateStiffnessOnly(ByVal solutions As List(Of EarthPressure.SoilLayer2), ByVal ntvdic As BoringHelpers.Boring, ByVal FEMmodel As SummaryTableBuilder.DesignSection, ByVal targetLayerID As Integer, ByVal rng As Random, ByVal mutationRate As Double, Optional ByVal layersWithConstraint As List(Of Integer) = Nothing)
 
             ' Mutate the stiffness parameter (E) for Sand/Clay/Glacial Till/Marl/Chalk and Boundary based on the specified layerID.
 

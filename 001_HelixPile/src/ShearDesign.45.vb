@@ -15,7 +15,7 @@ Partial Module ShearDesign
                                  ByVal Vu_DL As Double,
                                  ByRef IsSeismic As Boolean,
                                  ByRef ColShearForce As FractionBuilder,
-                                 ByRef ResultTable As ProjectInfo2) As Double
+                                 ByRef ResultTable As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim SpacingLimit As Double
             Dim UC As UnitConversion

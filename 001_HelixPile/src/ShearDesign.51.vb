@@ -1,7 +1,7 @@
 Partial Friend Module ShearDesign
 
     Partial Public Class ShearCalculator
-        Public Function AREMA_2021_Vu_CIRCOL(ByRef concU As ConcreteSection, L1 As Double, LL1 As Double, ByRef IsOverstress As Boolean, ByRef DesignedVary As Boolean, ByRef ErrString As String, inputUnitTypeE As Integer, ByRef DesignedBe As Double, ByRef WarningSteelCode As Boolean, ByRef Section As ConcreteCode, Vmax As Double, ByRef isVsup170 As Boolean, ByRef UnitData As FractionBuilder, ByRef NumData As ProjectInfo2) As Double
+        Public Function AREMA_2021_Vu_CIRCOL(ByRef concU As ConcreteSection, L1 As Double, LL1 As Double, ByRef IsOverstress As Boolean, ByRef DesignedVary As Boolean, ByRef ErrString As String, inputUnitTypeE As Integer, ByRef DesignedBe As Double, ByRef WarningSteelCode As Boolean, ByRef Section As ConcreteCode, Vmax As Double, ByRef isVsup170 As Boolean, ByRef UnitData As FractionBuilder, ByRef NumData As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim maxSpacing As Double
             Dim unitFt As UnitConversion

@@ -10,7 +10,7 @@ Partial Friend Module SlabReinforcement
         ''' return the bar counts, s and e return the index range of the last group written, and SW
         ''' is overwritten for the caller.
         ''' </summary>
-        Public Sub Pass_to_slabReinf_Y_dir(ByRef Segma As Integer, ByRef Segmai As Integer, ByRef Segmak As Integer, ByRef e As Integer, ByRef s As Integer, ByRef SW As Double, ByRef Ud As ProjectInfo2)
+        Public Sub Pass_to_slabReinf_Y_dir(ByRef Segma As Integer, ByRef Segmai As Integer, ByRef Segmak As Integer, ByRef e As Integer, ByRef s As Integer, ByRef SW As Double, ByRef Ud As ProjectInfoHelper.ProjectInfo2)
 
             Dim l As Integer
             Dim Spacing As Double

@@ -360,8 +360,8 @@ Partial Friend Module SlabReinforcement
         Public Height, EffectiveDepth, OffsetX As Double
         Public OffsetY As Double
         Public Beff As Double
-        Public BottomRebars() As Rebar
-        Public BottomRebars2() As Rebar
+        Public BottomRebars() As SlabDesign.Rebar
+        Public BottomRebars2() As SlabDesign.Rebar
         Public Cover As Double
         Public Edge_Is_Fixed As Boolean
         Public Direction As Integer

@@ -1,7 +1,7 @@
 Module MOD_SlabStripGenerator
     Public Class SlabStripGenerator
 
-        Public Shared Function GenerateSlabStripsRect(ByRef f As Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)
+        Public Shared Function GenerateSlabStripsRect(ByRef f As MOD_Footings.Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)
             Dim FT As Footing
             FT = f
             Dim myStrips As New List(Of SlabStrip)
@@ -221,7 +221,7 @@ Module MOD_SlabStripGenerator
             End If
             Return myStrips
         End Function
-        Public Shared Function GetPileStripWidth(ByRef F As Footing, ByRef iPILE As Integer, ByVal MyBaseWidth As Double) As Double
+        Public Shared Function GetPileStripWidth(ByRef F As MOD_Footings.Footing, ByRef iPILE As Integer, ByVal MyBaseWidth As Double) As Double
             GetPileStripWidth = MyBaseWidth
             ' Modes other than the four below return MyBaseWidth unchanged.
             Select Case F.PreferredReinforcements.PileCapStripMode
@@ -315,7 +315,7 @@ Module MOD_SlabStripGenerator
             ls.Strips.Add(myseg)
             Return ls
         End Function
-        Public Shared Function GeneratePileXposList(ByRef F As Footing) As List(Of Double)
+        Public Shared Function GeneratePileXposList(ByRef F As MOD_Footings.Footing) As List(Of Double)
             GeneratePileXposList = New List(Of Double)
             For Each p In F.Piles
                 GeneratePileXposList.Add(p.localX)
@@ -324,7 +324,7 @@ Module MOD_SlabStripGenerator
             Mod_Math.ListRemoveDuplicates(GeneratePileXposList)
             GeneratePileXposList.Sort()
         End Function
-        Public Shared Function GeneratePileYposList(ByRef F As Footing) As List(Of Double)
+        Public Shared Function GeneratePileYposList(ByRef F As MOD_Footings.Footing) As List(Of Double)
             GeneratePileYposList = New List(Of Double)
             For Each p In F.Piles
                 GeneratePileYposList.Add(p.localY)
@@ -349,7 +349,7 @@ Module MOD_SlabStripGenerator
             Next
             Return False
         End Function
-        Public Shared Function GenerateSlabAnyShape(ByRef F As Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)
+        Public Shared Function GenerateSlabAnyShape(ByRef F As MOD_Footings.Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)
             Dim myStrips As New List(Of SlabStrip)
             Dim FT As Footing = F
             Dim MyBaseWidth As Double
@@ -794,7 +794,7 @@ Module MOD_SlabStripGenerator
             Return ls
         End Function
 
-        Public Shared Sub CalculateStripsForFooting(ByRef F As Footing, ByRef MyI As ProjectInformation, ByRef DS As DesignSection, ByVal IndxFT As Integer)
+        Public Shared Sub CalculateStripsForFooting(ByRef F As MOD_Footings.Footing, ByRef MyI As ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection, ByVal IndxFT As Integer)
             '*( Calculate obtains the maximum moments (factored) etc. from the results by considering the minimum and maximum design cases.*
             '(  Results are stored within each class                                                 *
             '*************************************************************************************************
@@ -851,7 +851,7 @@ Module MOD_SlabStripGenerator
 
         End Sub
         Public Shared Sub CalculateMomentsForStripSegment(ByRef o As SlabStripSegment, ByRef R As List(Of MOD_PileCapResults.PileCapMeshResults),
-                                                   ByRef MyI As ProjectInformation, ByRef F As Footing)
+                                                   ByRef MyI As ProjectInformation, ByRef F As MOD_Footings.Footing)
             '*( Calculate the results of the slab strip segment coordinates and results                           *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
             '*************************************************************************************************
@@ -885,7 +885,7 @@ Module MOD_SlabStripGenerator
 
         End Sub
         Public Shared Sub CalculateMomentsForStripSegmentFE(ByRef o As SlabStripSegment, ByRef R As FEpilegroup3D,
-                                                    ByRef MyI As ProjectInformation, ByRef F As Footing)
+                                                    ByRef MyI As ProjectInformation, ByRef F As MOD_Footings.Footing)
             '*( Calculate the results of the slab strip segment coordinates and results                           *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
             '*************************************************************************************************
@@ -1142,7 +1142,7 @@ Module MOD_SlabStripGenerator
             Next
 
         End Sub
-        Public Shared Sub CalculateMaxMinFactoredForSlabStripSegment(ByRef o As SlabStripSegment, ByRef DS As DesignSection)
+        Public Shared Sub CalculateMaxMinFactoredForSlabStripSegment(ByRef o As SlabStripSegment, ByRef DS As MOD_DesignSection.DesignSection)
             '*( Calculates the maximum and minimum factored slab strip segment analysis results,              *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
             '*************************************************************************************************
@@ -1206,7 +1206,7 @@ Module MOD_SlabStripGenerator
             o.MminUglobal = o.MminU
             o.VmaxUglobal = o.VmaxU
         End Sub
-        Public Shared Sub PassStandardReinforcements(ByRef F As Footing)
+        Public Shared Sub PassStandardReinforcements(ByRef F As MOD_Footings.Footing)
             For Each s In F.SlabStrips
 
                 For Each x In s.Strips
@@ -1291,7 +1291,7 @@ Module MOD_SlabStripGenerator
             End If
 
         End Function
-        Public Shared Sub SetStripSegmentUltimateMomentCapacitiesForFooting(ByRef F As Footing, ByRef DS As DesignSection)
+        Public Shared Sub SetStripSegmentUltimateMomentCapacitiesForFooting(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
             'This strip should have been provided with the input reinforcement and with factored moments
             Dim H As Double
             ' H is the cap thickness in section units.
@@ -1373,7 +1373,7 @@ Module MOD_SlabStripGenerator
             vCAPtop = CRS.ConcreteSection_ShearCapacity(CSB, CC, BB, BE, False, IsSpecial, T_cap, Mcrack <> 0.0, MyI, UseCrack, 0.0, EpsSh, A_Pol)
 
         End Sub
-        Public Shared Sub GenerateFootingCapBars(ByRef FT As Footing, ByRef MyI As ProjectInformation)
+        Public Shared Sub GenerateFootingCapBars(ByRef FT As MOD_Footings.Footing, ByRef MyI As ProjectInformation)
             'dar los bars a los slab strips
             For Each s In FT.SlabStrips
 
@@ -1679,7 +1679,7 @@ Module MOD_SlabStripGenerator
 
             End If
         End Sub
-        Public Shared Sub RepositionSlabStripPlacedRebars(ByRef F As Footing)
+        Public Shared Sub RepositionSlabStripPlacedRebars(ByRef F As MOD_Footings.Footing)
             For Each s In F.SlabStrips
                 For Each w In s.Strips
                     RepositionSlabStripPlacedRebars(w, F.z, F.T)
@@ -1784,7 +1784,7 @@ Module MOD_SlabStripGenerator
 
         End Sub
 
-        Public Shared Function Redesign_FootingReinforcement(ByRef F As Footing, ByRef MyResult As String, ByRef DS As DesignSection) As Boolean
+        Public Shared Function Redesign_FootingReinforcement(ByRef F As MOD_Footings.Footing, ByRef MyResult As String, ByRef DS As MOD_DesignSection.DesignSection) As Boolean
             Dim pt As ConcreteCode = ConcreteCodes(DS.ConcCodeIndex)
             Dim ConcIndex As Integer = DS.ConcCodeIndex
 
@@ -1819,8 +1819,8 @@ Module MOD_SlabStripGenerator
             End If
 
         End Function
-        Public Shared Function Redesign_SlabStripSet(ByRef vps As List(Of SlabStrip), ByRef F As Footing, ByRef MyResult As String, ByRef MyC As ConcreteCode,
-                                                     ByRef ConcreteCodeIndex As Integer, ByRef DS As DesignSection, ByVal TreatAsSlab As Boolean, Optional ByVal addDescribe As String = "") As Boolean
+        Public Shared Function Redesign_SlabStripSet(ByRef vps As List(Of SlabStrip), ByRef F As MOD_Footings.Footing, ByRef MyResult As String, ByRef MyC As ConcreteCode,
+                                                     ByRef ConcreteCodeIndex As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByVal TreatAsSlab As Boolean, Optional ByVal addDescribe As String = "") As Boolean
             'this method is called to design a slab strip element, it should be used with the input from a reinforced concrete SLAB in x or y directions
             Dim PassTopRebar As Boolean = False
             Dim PassBotRebar As Boolean = False
@@ -1886,8 +1886,8 @@ Module MOD_SlabStripGenerator
 
         End Function
         Public Shared Function Redesign_SlabStrip(ByRef MyS As SlabStrip,
-                                    ByRef F As Footing, ByRef MyResult As String, ByRef MyC As ConcreteCode,
-                                    ByRef ConcreteCodeIndex As Integer, ByRef DS As DesignSection,
+                                    ByRef F As MOD_Footings.Footing, ByRef MyResult As String, ByRef MyC As ConcreteCode,
+                                    ByRef ConcreteCodeIndex As Integer, ByRef DS As MOD_DesignSection.DesignSection,
                             ByVal PassTopReinforcement As Boolean, ByVal PassBotReinforcement As Boolean, ByVal AddBaseDescribe As String, Optional ByVal TreatAsSlab As Boolean = False,
                             Optional MinSpacing As Double = -1.0, Optional ByVal MaxSpacing As Double = -1.0) As Boolean
             '*********************************************
@@ -2147,7 +2147,7 @@ Module MOD_SlabStripGenerator
             End If
             Return myi
         End Function
-        Public Shared Sub CalculatePunchingZones(ByRef F As Footing, ByRef DS As DesignSection)
+        Public Shared Sub CalculatePunchingZones(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
             F.PunchingResults.StageRes.Clear()
             F.PunchingResults.StageResTension.Clear()
             If F.MaterialType = eMaterialType.Rock Then Exit Sub
@@ -2200,7 +2200,7 @@ Module MOD_SlabStripGenerator
             Next
 
         End Sub
-        Public Shared Function GenerateInitialPunchingZone(ByRef p As FootingPile, ByRef T As Double, ByRef xF() As Double, ByRef yF() As Double, ByRef MyI As ProjectInformation, ByRef F As Footing, ByRef iPILE As Integer, ByRef MyN As Integer, ByVal LookAtTension As Boolean) As PunchingShearPerimeter
+        Public Shared Function GenerateInitialPunchingZone(ByRef p As MOD_Footings.FootingPile, ByRef T As Double, ByRef xF() As Double, ByRef yF() As Double, ByRef MyI As ProjectInformation, ByRef F As MOD_Footings.Footing, ByRef iPILE As Integer, ByRef MyN As Integer, ByVal LookAtTension As Boolean) As PunchingShearPerimeter
             GenerateInitialPunchingZone = New PunchingShearPerimeter
             Dim PdZ As Double = 0.0  'Plate thickness
             If p.UseHeaderPlate Then
@@ -2922,7 +2922,7 @@ Module MOD_SlabStripGenerator
             End If
             Return Nothing
         End Function
-        Public Shared Sub CalculatePunchingCapacitiesAndChecks(ByRef F As Footing, ByRef DS As DesignSection)
+        Public Shared Sub CalculatePunchingCapacitiesAndChecks(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection)
             'Punching Is calculated
             'the capacities are calculated
             'the capacities are compared
@@ -3021,7 +3021,7 @@ Module MOD_SlabStripGenerator
                 F.PunchingResults.RAT_MAX = Math.Max(F.PunchingResults.RAT_MAX, o.RAT_MAX)
             Next
         End Sub
-        Public Shared Sub PunchingShearPerimeterCalcCapEtc(ByRef o As PunchingShearPerimeter, ByRef FT As Footing, ByRef fvc As Double, ByRef MyI As ProjectInformation, ByRef FS As Double, ByRef MyN As Integer, ByVal OptTensionOnly As Boolean)
+        Public Shared Sub PunchingShearPerimeterCalcCapEtc(ByRef o As PunchingShearPerimeter, ByRef FT As MOD_Footings.Footing, ByRef fvc As Double, ByRef MyI As ProjectInformation, ByRef FS As Double, ByRef MyN As Integer, ByVal OptTensionOnly As Boolean)
             ' Lt is the total length of all perimeter pieces.
             Dim Lt As Double = 0.0
             For Each p In o.PERS

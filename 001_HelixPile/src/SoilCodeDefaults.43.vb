@@ -17,7 +17,7 @@ Partial Module SoilCodeDefaults
             End Try
         End Sub
 
-        Public Function CodeModeCanBeApplied(ByRef v() As DesignSection, ByRef codeMode As GeneralCodeMode, ByRef ShowMsgIfNot As Boolean) As Boolean
+        Public Function CodeModeCanBeApplied(ByRef v() As SummaryTableBuilder.DesignSection, ByRef codeMode As GeneralCodeMode, ByRef ShowMsgIfNot As Boolean) As Boolean
 
             CodeModeCanBeApplied = False
             If codeMode.Enabled = False Then Exit Function
@@ -44,7 +44,7 @@ Partial Module SoilCodeDefaults
 
         End Function
 
-        Public Sub PassCodeSettings(ByRef sections As DesignSection(), ByRef ShadeCodeAllMatchedToast As Boolean, ByRef codeMode As GeneralCodeMode)
+        Public Sub PassCodeSettings(ByRef sections As SummaryTableBuilder.DesignSection(), ByRef ShadeCodeAllMatchedToast As Boolean, ByRef codeMode As GeneralCodeMode)
 
             Dim CurrentModeParameters As Integer = sections.GetUpperBound(0)
             Dim HasToGenerateAllSoilCases As Boolean = False
@@ -74,7 +74,7 @@ Partial Module SoilCodeDefaults
             Catch ex As Exception
             End Try
         End Sub
-        Public Sub PassStructuralCodeSettingsToAllDS(ByRef codeMode As GeneralCodeMode, ByRef sections As DesignSection())
+        Public Sub PassStructuralCodeSettingsToAllDS(ByRef codeMode As GeneralCodeMode, ByRef sections As SummaryTableBuilder.DesignSection())
 
             Try
                 For i As Integer = 0 To sections.GetUpperBound(0)
@@ -99,7 +99,7 @@ Partial Module SoilCodeDefaults
             End Try
 
         End Sub
-        Public Sub PassStructuralCodeSettings(ByRef CodeModes As GeneralCodeMode, ByRef section As DesignSection)
+        Public Sub PassStructuralCodeSettings(ByRef CodeModes As GeneralCodeMode, ByRef section As SummaryTableBuilder.DesignSection)
 
             section.SteelCodeIndex = CodeModes.SteelCodeIndex
             section.MySteelCode = CodeModes.SteelCodeIndex

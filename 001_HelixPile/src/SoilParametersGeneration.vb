@@ -266,7 +266,7 @@ skip:
     ''' <summary>
     ''' We modify soils in the dt3
     ''' </summary>
-    Private Function getSoils(ByRef project As ProjectModel) As List(Of SoilLayer2)
+    Private Function getSoils(ByRef project As ProjectModel) As List(Of EarthPressure.SoilLayer2)
         Dim sec = project.DesignSections(UnitConversions.SelectedLoadCase)
         Dim bor = project.Borings(sec.BoringIndex)
         Dim s As New List(Of SoilLayer2)
@@ -279,7 +279,7 @@ skip:
     ''' <summary>
     ''' We modify soils in the dt3
     ''' </summary>
-    Private Sub SetSoils(ByRef project As ProjectModel, ByRef soils As List(Of SoilLayer2))
+    Private Sub SetSoils(ByRef project As ProjectModel, ByRef soils As List(Of EarthPressure.SoilLayer2))
         Dim sec = project.DesignSections(UnitConversions.SelectedLoadCase)
         Dim bor = project.Borings(sec.BoringIndex)
 

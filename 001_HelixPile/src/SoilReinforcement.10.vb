@@ -4,7 +4,7 @@ Partial Public Class Support
     '-----------------------
     '--RESULTS-------------------
 
-    Public Function SlabStiffnessChangeForSubgradeReactionSprings(ByRef SlabHQ As ConcreteSection, ByRef Pressure As Double, ByRef YP As Double, ByRef Un As ProjectInfo2, Optional ByRef TextOutput As String = "", Optional ByRef HeaderSpace As String = "") As Double
+    Public Function SlabStiffnessChangeForSubgradeReactionSprings(ByRef SlabHQ As ConcreteSection, ByRef Pressure As Double, ByRef YP As Double, ByRef Un As ProjectInfoHelper.ProjectInfo2, Optional ByRef TextOutput As String = "", Optional ByRef HeaderSpace As String = "") As Double
 
         Dim SlabInertia As Double
         SlabInertia = SlabHQ.Return_Ixx(False, Un) * SlabHQ.ElasticModulus * Un.Spacing / Spacing
@@ -23,7 +23,7 @@ Partial Public Class Support
     End Function
 
 
-    Public Function ReturnBaseSubgradeModulus(ByRef Stage As Integer, ByRef ProjInfo As DesignSection, ByRef Mats As List(Of SoilLayer2), ByRef AllSoils() As ConcreteSection, ByRef Borings As List(Of Boring), ByRef Model As ProjectModel) As Double
+    Public Function ReturnBaseSubgradeModulus(ByRef Stage As Integer, ByRef ProjInfo As SummaryTableBuilder.DesignSection, ByRef Mats As List(Of EarthPressure.SoilLayer2), ByRef AllSoils() As ConcreteSection, ByRef Borings As List(Of BoringHelpers.Boring), ByRef Model As ProjectModel) As Double
         Dim tLfree As Double = Lfree
         If UseCustomUnbraced Then
             tLfree = Math.Min(tLfree, LuV * BinaryResources.GetDouble(11))
@@ -42,7 +42,7 @@ Partial Public Class Support
         Return k1
     End Function
 
-    Public Function BaseSlabDyWithEndMoments(ByRef y As Double, ByRef Lfree As Double, ByRef ML As Double, ByRef MR As Double, ByRef Stiffness As Double, ByRef Un As ProjectInfo2) As Double
+    Public Function BaseSlabDyWithEndMoments(ByRef y As Double, ByRef Lfree As Double, ByRef ML As Double, ByRef MR As Double, ByRef Stiffness As Double, ByRef Un As ProjectInfoHelper.ProjectInfo2) As Double
         Dim kRslab As Double = y - BaseOffset
         Dim kR As Double = MR * Lfree * kRslab * (BinaryResources.GetDouble(9) - (kRslab / Lfree) ^ BinaryResources.GetDouble(11)) / (BinaryResources.GetDouble(92) * Stiffness)
         Dim kL As Double = BaseOffset + Lfree - y
@@ -50,7 +50,7 @@ Partial Public Class Support
         Return (kR + kL1) * Un.Scale ^ BinaryResources.GetDouble(43)
     End Function
 
-    Public Function NL_SlabStiffness(ByRef SlabHQ As ConcreteSection, ByRef Un As ProjectInfo2) As Double
+    Public Function NL_SlabStiffness(ByRef SlabHQ As ConcreteSection, ByRef Un As ProjectInfoHelper.ProjectInfo2) As Double
         Dim tSlabStiffness As Double
         tSlabStiffness = SlabHQ.Return_Ixx(False, Un) * SlabHQ.ElasticModulus * Un.Spacing / Spacing
         If MomentEffective > BinaryResources.GetDouble(8) Then
@@ -59,7 +59,7 @@ Partial Public Class Support
         Return tSlabStiffness
     End Function
 
-    Public Sub SetBaseSlabDisplacementsAllStages(ByRef SlabF As ConcreteSection, ByRef Proj As DesignSection, ByRef Mats As List(Of SoilLayer2), ByRef AllSoils() As ConcreteSection, ByRef Model As ProjectModel)
+    Public Sub SetBaseSlabDisplacementsAllStages(ByRef SlabF As ConcreteSection, ByRef Proj As SummaryTableBuilder.DesignSection, ByRef Mats As List(Of EarthPressure.SoilLayer2), ByRef AllSoils() As ConcreteSection, ByRef Model As ProjectModel)
         Dim tFixedEndBaseSlabStiffness As Double = NL_SlabStiffness(SlabF, Proj.ProjectInfo)
         Dim tBaseK As Double
         tBaseK = Lfree
@@ -83,19 +83,19 @@ Partial Public Class Support
         Next
     End Sub
 
-    Public Sub SetBaseSlabDisplacementsStage(ByRef LE As ProfileData, ByRef r As StageResult, ByRef tFixedEndBaseSlabStiffness As Double, ByRef ML As Double, ByRef MR As Double, ByRef Lfree As Double, ByRef Un As ProjectInfo2)
+    Public Sub SetBaseSlabDisplacementsStage(ByRef LE As ProfileData, ByRef r As ProfileModel.StageResult, ByRef tFixedEndBaseSlabStiffness As Double, ByRef ML As Double, ByRef MR As Double, ByRef Lfree As Double, ByRef Un As ProjectInfoHelper.ProjectInfo2)
         For j = 0 To LE.XCoordinates.GetUpperBound(0)
             r.Rotation(j) = BaseSlabDyWithEndMoments(LE.XCoordinates(j), Lfree, ML, MR, tFixedEndBaseSlabStiffness, Un)
         Next
     End Sub
 
-    Public Sub SetBaseSlabReactionPressuresStage(ByRef LE As ProfileData, ByRef r As StageResult, ByRef SubgradeModulus As Double, ByRef Un As ProjectInfo2)
+    Public Sub SetBaseSlabReactionPressuresStage(ByRef LE As ProfileData, ByRef r As ProfileModel.StageResult, ByRef SubgradeModulus As Double, ByRef Un As ProjectInfoHelper.ProjectInfo2)
         For j = 0 To LE.XCoordinates.GetUpperBound(0)
             r.Load(j) = Math.Max(r.Rotation(j), BinaryResources.GetDouble(8)) * SubgradeModulus * Un.Span
         Next
     End Sub
 
-    Public Sub AddValueToBaseReaction(ByRef r As StageResult, ByRef wP As Double)
+    Public Sub AddValueToBaseReaction(ByRef r As ProfileModel.StageResult, ByRef wP As Double)
         For j = 0 To r.Load.GetUpperBound(0)
             r.Load(j) += wP
         Next

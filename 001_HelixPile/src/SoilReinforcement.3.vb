@@ -126,7 +126,7 @@ Partial Module SoilReinforcement
     Public Sub REDIM_Support_Results(ByVal ANCHnStages As Integer, ByRef support As List(Of Support),
                                     ByVal AutoResetResults As Boolean,
                                     ByRef DATA() As ConcreteSection,
-                                    ByRef MyResults As ProjectInfo2)
+                                    ByRef MyResults As ProjectInfoHelper.ProjectInfo2)
         If support.Count = 0 Then Exit Sub
         For A = 0 To support.Count - 1
             REDIM_Support_Results(ANCHnStages, support(A), AutoResetResults, DATA, MyResults)
@@ -136,7 +136,7 @@ Partial Module SoilReinforcement
     Public Sub REDIM_Support_Results(ByVal Nstages As Integer, ByRef support As Support,
                                     ByVal AutoResetResults As Boolean,
                                     ByRef DATA() As ConcreteSection,
-                                    ByRef MyResults As ProjectInfo2)
+                                    ByRef MyResults As ProjectInfoHelper.ProjectInfo2)
         Dim A As Integer
         Dim Treatslabasplug As Boolean
         Dim X As Double

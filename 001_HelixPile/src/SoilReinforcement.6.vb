@@ -1,7 +1,7 @@
 Partial Module SoilReinforcement
 
     Public Sub StrutSupportPassBeamLoads(ByVal i As Integer, ByRef BeamToPass As BeamCheckData, ByRef StrutOrTieback As BeamLoad, ByRef Strut As Support, ByRef WallStrut As TimberSection, ByVal DoBuild As Boolean, ByVal DoLoads As Boolean,
-                                        ByRef supportIndex As Integer, ByRef Unit As ProjectInfo2, ByRef Unempty As Boolean, ByRef Line As DesignSection, ByRef Report As FractionBuilder, ByRef Failover As Boolean, ByRef GammaW As Double,
+                                        ByRef supportIndex As Integer, ByRef Unit As ProjectInfoHelper.ProjectInfo2, ByRef Unempty As Boolean, ByRef Line As SummaryTableBuilder.DesignSection, ByRef Report As FractionBuilder, ByRef Failover As Boolean, ByRef GammaW As Double,
                                         ByRef Ka As Double, ByRef Pam As Double, ByRef Project As ProjectModel)
 
         If DoBuild = True Then
@@ -77,7 +77,7 @@ Partial Module SoilReinforcement
 
     End Sub
 
-    Public Sub Add_AccidentalLoadFromSupport(ByRef StrutOrTieback As BeamLoad, ByRef BeamToPass As BeamCheckData, ByRef Strut As Support, ByRef i As Integer, ByRef Report As FractionBuilder, ByRef GammaW As Double, ByRef Unit As ProjectInfo2)
+    Public Sub Add_AccidentalLoadFromSupport(ByRef StrutOrTieback As BeamLoad, ByRef BeamToPass As BeamCheckData, ByRef Strut As Support, ByRef i As Integer, ByRef Report As FractionBuilder, ByRef GammaW As Double, ByRef Unit As ProjectInfoHelper.ProjectInfo2)
         'accidental load (point on strut)
         If Strut.PaccidentH(i) <> 0 Or Strut.PaccidentY(i) <> 0 Then
             Dim Mx As Double
@@ -152,7 +152,7 @@ Partial Module SoilReinforcement
 
     End Sub
 
-    Public Sub SlabSupportFactoredMomentsShears(ByRef Strut As Support, ByRef i As Integer, ByRef Wall As ConcreteSection, ByRef DSW As Double, ByRef DSE As Double, ByRef Unit As ProjectInfo2, ByRef Walls() As ConcreteSection, ByRef Concretes() As Material)
+    Public Sub SlabSupportFactoredMomentsShears(ByRef Strut As Support, ByRef i As Integer, ByRef Wall As ConcreteSection, ByRef DSW As Double, ByRef DSE As Double, ByRef Unit As ProjectInfoHelper.ProjectInfo2, ByRef Walls() As ConcreteSection, ByRef Concretes() As Material)
 
         'factored moment on slab strip
         Dim wUW As Double = SlabDesign.W_Slab(Wall, Unit.UnitSystem, Unit, Concretes(Wall.ConcMatIndex).UnitWeight)
@@ -226,7 +226,7 @@ Partial Module SoilReinforcement
 
     End Sub
 
-    Public Sub SlabSupportFactoredMomentsShearsFEM(ByRef Strut As Support, ByRef i As Integer, ByRef Wall As ConcreteSection, ByRef DSW As Double, ByRef DSE As Double, ByRef Unit As ProjectInfo2, ByRef Concretes() As Material)
+    Public Sub SlabSupportFactoredMomentsShearsFEM(ByRef Strut As Support, ByRef i As Integer, ByRef Wall As ConcreteSection, ByRef DSW As Double, ByRef DSE As Double, ByRef Unit As ProjectInfoHelper.ProjectInfo2, ByRef Concretes() As Material)
 
         'factored moment on slab strip
         Dim wUW As Double = SlabDesign.W_Slab(Wall, Unit.UnitSystem, Unit, Concretes(Wall.ConcMatIndex).UnitWeight)
@@ -268,7 +268,7 @@ Partial Module SoilReinforcement
 
     End Sub
 
-    Public Function StrutCenterSettlement(ByRef Lb As Double, ByRef Beam As StrutSection, ByRef Report As FractionBuilder, ByRef Unit As ProjectInfo2) As Double
+    Public Function StrutCenterSettlement(ByRef Lb As Double, ByRef Beam As StrutSection, ByRef Report As FractionBuilder, ByRef Unit As ProjectInfoHelper.ProjectInfo2) As Double
 
         Dim Inert As Double
         Dim Fbb As Double = Beam.BeamData.W * Unit.Radius
@@ -289,7 +289,7 @@ Partial Module SoilReinforcement
 
     End Function
 
-    Public Function StrutCenterSettlementTimber(ByRef Lb As Double, ByRef Beam As TimberSection, ByRef Report As FractionBuilder, ByRef Unit As ProjectInfo2, ByRef Concretes() As Material) As Double
+    Public Function StrutCenterSettlementTimber(ByRef Lb As Double, ByRef Beam As TimberSection, ByRef Report As FractionBuilder, ByRef Unit As ProjectInfoHelper.ProjectInfo2, ByRef Concretes() As Material) As Double
 
         Dim Inert As Double
         Dim Fbb As Double
@@ -300,7 +300,7 @@ Partial Module SoilReinforcement
 
     End Function
 
-    Public Function NumberOfActiveSupports(ByRef StageLoad As Integer, ByRef SupportList As System.Collections.Generic.List(Of Support), ByRef WallIndex As Integer, ByRef Case0 As RetainingWall, ByRef Line As DesignSection) As Integer
+    Public Function NumberOfActiveSupports(ByRef StageLoad As Integer, ByRef SupportList As System.Collections.Generic.List(Of Support), ByRef WallIndex As Integer, ByRef Case0 As RetainingWall, ByRef Line As SummaryTableBuilder.DesignSection) As Integer
 
         Dim n As Integer = 0
         For i As Integer = 0 To SupportList.Count - 1
@@ -324,7 +324,7 @@ Partial Module SoilReinforcement
 
     End Function
 
-    Public Function TiebackStiffnessCNmethod(ByRef Tieback As Tieback, ByRef Unit As ProjectInfo2, ByRef Strut As Support, ByRef Prestressed As Boolean, ByRef Project As ProjectModel) As Double
+    Public Function TiebackStiffnessCNmethod(ByRef Tieback As Calculations.Tieback, ByRef Unit As ProjectInfoHelper.ProjectInfo2, ByRef Strut As Support, ByRef Prestressed As Boolean, ByRef Project As ProjectModel) As Double
 
         Dim Et As Double = Project.RebarSteel(Tieback.RebarMatIndex).E
         Dim Ec As Double = Project.Concrete(Tieback.ConcMatIndex).E

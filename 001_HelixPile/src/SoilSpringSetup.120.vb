@@ -7,7 +7,7 @@ Partial Module SoilSpringSetup
         Public Shared Sub SetImpactStresses_MyWToW2(ByRef s As Integer, ByRef r1 As WallSolver, ByRef r2 As WallSolver, _
                                              ByRef MyWall1 As StageSettings, ByRef MyWall2 As StageSettings,
                                              ByRef BottomEl As Integer, ByRef ActiveWidth As Double, ByRef msg As String, ByRef MsgEx As String, ByRef msg_shortened As Boolean, _
-                                             ByRef paragraph As FractionBuilder, ByRef v As ProjectInfo2)
+                                             ByRef paragraph As FractionBuilder, ByRef v As ProjectInfoHelper.ProjectInfo2)
             Dim NetHydrostatic As Double = 0
             Dim WallTopEL As Double = 0
             Try
@@ -171,9 +171,9 @@ Partial Module SoilSpringSetup
         End Sub
 
         ' DIAMETRIKI
-        Public Shared Sub CalculateImpactStresses(ByVal i As Integer, ByRef ListOfResults As List(Of Support), _
-                                         ByRef ExcavStageData As List(Of SoilLayer2),
-                                         ByRef project As ProjectInfo2, ByRef evaluations As SoilCodeSet, ByRef DesignSets As DesignSection,
+        Public Shared Sub CalculateImpactStresses(ByVal i As Integer, ByRef ListOfResults As List(Of SoilReinforcement.Support), _
+                                         ByRef ExcavStageData As List(Of EarthPressure.SoilLayer2),
+                                         ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef evaluations As SoilCodeSet, ByRef DesignSets As SummaryTableBuilder.DesignSection,
                                          ByRef msgbox As TextBox,
                                          ByRef ErrorStage() As Integer, ByRef TotalErrors As Integer,
                                          ByRef ErrorWalls As TextBox, ByRef loadingBar As ProgressBar,
@@ -211,9 +211,9 @@ Partial Module SoilSpringSetup
         End Sub
 
         ' ANAMESA DUO TOIXON
-        Public Shared Sub CalculateImpactStresses(ByVal i As Integer, ByRef ListOfResults As List(Of Support), _
-                                         ByRef ExcavStageData As List(Of SoilLayer2),
-                                         ByRef project As ProjectInfo2, ByRef evaluations As SoilCodeSet, ByRef DesignSets As DesignSection,
+        Public Shared Sub CalculateImpactStresses(ByVal i As Integer, ByRef ListOfResults As List(Of SoilReinforcement.Support), _
+                                         ByRef ExcavStageData As List(Of EarthPressure.SoilLayer2),
+                                         ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef evaluations As SoilCodeSet, ByRef DesignSets As SummaryTableBuilder.DesignSection,
                                          ByRef msgbox As TextBox,
                                          ByRef ErrorStage() As Integer, ByRef TotalErrors As Integer,
                                          ByRef ErrorWalls As TextBox, ByRef loadingBar As ProgressBar,

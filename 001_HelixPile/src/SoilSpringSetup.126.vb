@@ -7,7 +7,7 @@ Partial Module SoilSpringSetup
         ''' node. One working boring is reused and recopied from sourceBoring for each stage, so a
         ''' zone adjustment made for one stage does not carry into the next.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStandardProp_BASE_WithZones(ByRef sourceBoring As Boring, ByRef solver As WallSolver, ByRef stages As List(Of StageSettings), ByRef flow As FlowSettings, ByRef soilLayers As List(Of SoilLayer2), ByRef section As DesignSection, ByRef setActivation As Boolean, ByRef mode As Integer)
+        Public Shared Sub SetUp_SoilSpringStandardProp_BASE_WithZones(ByRef sourceBoring As BoringHelpers.Boring, ByRef solver As WallSolver, ByRef stages As List(Of StageSettings), ByRef flow As FlowSettings, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef section As SummaryTableBuilder.DesignSection, ByRef setActivation As Boolean, ByRef mode As Integer)
             Dim i As Integer
             Dim j As Integer
             Dim TotBoring_Up As Integer = stages.Count - 1
@@ -115,7 +115,7 @@ Partial Module SoilSpringSetup
         ''' Applies the same flag rules as the zoned base version. The boring comes from the first
         ''' surface line at the wall x and is shared by all stages without zone adjustment.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal sourceBoring As Boring, ByRef solver As WallSolver, ByRef stages As List(Of StageSettings), ByRef flow As FlowSettings, ByRef soilLayers As List(Of SoilLayer2), ByRef section As DesignSection, ByRef setActivation As Boolean, ByRef mode As Integer, ByRef wall As RetainingWall, ByRef project As ProjectModel)
+        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines(ByVal sourceBoring As BoringHelpers.Boring, ByRef solver As WallSolver, ByRef stages As List(Of StageSettings), ByRef flow As FlowSettings, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef section As SummaryTableBuilder.DesignSection, ByRef setActivation As Boolean, ByRef mode As Integer, ByRef wall As RetainingWall, ByRef project As ProjectModel)
 
             Dim NodeIdx As Integer
             Dim BoringIdx As Integer
@@ -232,7 +232,7 @@ Partial Module SoilSpringSetup
         ''' MyOriginalPair and copied into FreeFieldBoring before each stage's zone adjustment, so
         ''' adjustments do not pile up across stages.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines_WitZones(ByVal sourceBoring As Boring, ByRef solver As WallSolver, ByRef stages As List(Of StageSettings), ByRef flow As FlowSettings, ByRef soilLayers As List(Of SoilLayer2), ByRef section As DesignSection, ByRef setActivation As Boolean, ByRef mode As Integer, ByRef wall As RetainingWall, ByRef project As ProjectModel)
+        Public Shared Sub SetUp_SoilSpringStandardPropCustomLayerLines_WitZones(ByVal sourceBoring As BoringHelpers.Boring, ByRef solver As WallSolver, ByRef stages As List(Of StageSettings), ByRef flow As FlowSettings, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef section As SummaryTableBuilder.DesignSection, ByRef setActivation As Boolean, ByRef mode As Integer, ByRef wall As RetainingWall, ByRef project As ProjectModel)
 
             Dim BoringIdx As Integer
             Dim NodeIdx As Integer
@@ -354,7 +354,7 @@ Partial Module SoilSpringSetup
         ''' Only the entries for the given stage are written, apart from OCR, interface friction and
         ''' Poisson's ratio, which carry no stage index.
         ''' </summary>
-        Public Shared Sub Setup_LeftSoilSpringsStandardOneStage(ByRef layerBoring As Boring, ByRef solver As WallSolver, ByRef soilLayers As List(Of SoilLayer2), ByRef stage As Integer, ByRef section As DesignSection)
+        Public Shared Sub Setup_LeftSoilSpringsStandardOneStage(ByRef layerBoring As BoringHelpers.Boring, ByRef solver As WallSolver, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef stage As Integer, ByRef section As SummaryTableBuilder.DesignSection)
 
             Dim Nstrati As Integer = layerBoring.Nlayers()
             Dim i As Integer
@@ -590,7 +590,7 @@ Partial Module SoilSpringSetup
         ''' Uses the same layer lookup as the left side, for PassiveSprings. No undrained override
         ''' is applied here, and friction angle and cohesion are not set.
         ''' </summary>
-        Public Shared Sub Setup_RightSoilSpringsStandardOneStage(ByRef layerBoring As Boring, ByRef solver As WallSolver, ByRef soilLayers As List(Of SoilLayer2), ByRef stage As Integer, ByRef section As DesignSection)
+        Public Shared Sub Setup_RightSoilSpringsStandardOneStage(ByRef layerBoring As BoringHelpers.Boring, ByRef solver As WallSolver, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef stage As Integer, ByRef section As SummaryTableBuilder.DesignSection)
 
             Dim Nstrati As Integer = layerBoring.Nlayers()
             Dim ForceFactor As Double = BinaryResources.GetDouble(86)
@@ -736,7 +736,7 @@ Partial Module SoilSpringSetup
         ''' Uses BASE unless useCustomLines is set. The CustomLine branch is the only one that
         ''' receives project.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengthsOneStage(ByRef stageIndex As Integer, ByRef layerBoring As Boring, ByRef solver As WallSolver, ByRef stageData As StageSettings, ByRef options As AnalysisOptions, ByRef soilLayers As List(Of SoilLayer2), ByRef codeSet As SoilCodeSet, ByRef section As DesignSection, ByRef mode As Integer, ByRef useCustomLines As Boolean, ByRef wall As RetainingWall, ByRef baseSoilLayers As List(Of SoilLayer2), ByRef project As ProjectModel)
+        Public Shared Sub SetUp_SoilSpringStrengthsOneStage(ByRef stageIndex As Integer, ByRef layerBoring As BoringHelpers.Boring, ByRef solver As WallSolver, ByRef stageData As StageSettings, ByRef options As FlowBoundaryHelpers.AnalysisOptions, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef codeSet As SoilCodeSet, ByRef section As SummaryTableBuilder.DesignSection, ByRef mode As Integer, ByRef useCustomLines As Boolean, ByRef wall As RetainingWall, ByRef baseSoilLayers As List(Of EarthPressure.SoilLayer2), ByRef project As ProjectModel)
             If Not useCustomLines Then
                 SetUp_SoilSpringStrengthsOneStage_BASE(stageIndex, layerBoring, solver, stageData, options, soilLayers, codeSet, section, mode, wall, baseSoilLayers)
                 Return

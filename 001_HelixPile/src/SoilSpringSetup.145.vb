@@ -1,6 +1,6 @@
 Partial Module SoilSpringSetup
     Partial Public Class MseCalculator
-        Public Shared Function LoadFactor_StripSurcharge(ByRef SoilCaseNumber As Integer, ByRef msc As SurchargeCalculations.Surcharge, ByRef PositionNumber As Integer, ByRef msd As DesignSection, ByRef ssd As StageListHelpers.StageSettings, ByRef cp As SoilCodeDefaults.SoilCodeSet, ByRef msdIArea As Integer, ByRef debugString As String, ByRef msdAreaType As Integer, ByRef Is_Qult As Boolean, ByRef QultFactor As Double, ByRef QultAreaName As String, ByRef WriteFormula As Boolean, ByRef ms As FormulaFormatting.FractionBuilder) As Double
+        Public Shared Function LoadFactor_StripSurcharge(ByRef SoilCaseNumber As Integer, ByRef msc As SurchargeCalculations.Surcharge, ByRef PositionNumber As Integer, ByRef msd As SummaryTableBuilder.DesignSection, ByRef ssd As StageListHelpers.StageSettings, ByRef cp As SoilCodeDefaults.SoilCodeSet, ByRef msdIArea As Integer, ByRef debugString As String, ByRef msdAreaType As Integer, ByRef Is_Qult As Boolean, ByRef QultFactor As Double, ByRef QultAreaName As String, ByRef WriteFormula As Boolean, ByRef ms As FormulaFormatting.FractionBuilder) As Double
             Dim Comment As String, LoadFactor As Double = 1.0#, LoadCombinationIndex As Integer = -1
             Dim PSF As Double = 1.0#, SSF As Double = 1.0#, FinalFactor As Double
             Dim msc_NumberOfSurcharges As Integer, csd_Offset_Serviceability As Integer

@@ -5,7 +5,7 @@ Partial Module SoilSpringSetup
     ''' factored friction and cohesion, bond, unit weights, e50, stiffness, OCR, Ko, shear stiffness
     ''' and Poisson ratio. Nodes are matched to boring layers by their elevation RES.EL.
     ''' </summary>
-    Public Sub SetRightSideSprings(ByRef boring As Boring, ByRef iwal As Integer, ByRef soildata As WallSolver, ByRef soilsprop As List(Of SoilLayer2), ByRef walprop As List(Of StageSettings), ByRef stagecodes As SoilCodeSet, ByRef design As DesignSection, ByRef stageprop As List(Of SoilLayer2), ByRef profiles As List(Of Profile))
+    Public Sub SetRightSideSprings(ByRef boring As BoringHelpers.Boring, ByRef iwal As Integer, ByRef soildata As WallSolver, ByRef soilsprop As List(Of EarthPressure.SoilLayer2), ByRef walprop As List(Of StageSettings), ByRef stagecodes As SoilCodeSet, ByRef design As SummaryTableBuilder.DesignSection, ByRef stageprop As List(Of EarthPressure.SoilLayer2), ByRef profiles As List(Of ProfileStore.Profile))
 
         Dim nlayers As Integer = boring.Nlayers()
         Dim lay As Integer = BinaryResources.GetInt(0)
@@ -428,7 +428,7 @@ Partial Module SoilSpringSetup
     ''' <param name="Stages">Stage settings</param>
     ''' <param name="Nfs">Soil code set</param>
     ''' <param name="SPT">SPT borings</param>
-    Public Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef Analysis As WallSolver, ByRef UseUserInputCodes As SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfo2, ByRef Stages As DesignSection, ByRef Nfs As SoilCodeSet, ByRef SPT As List(Of BoringRecord))
+    Public Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef Analysis As WallSolver, ByRef UseUserInputCodes As SoilModule.SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfoHelper.ProjectInfo2, ByRef Stages As SummaryTableBuilder.DesignSection, ByRef Nfs As SoilCodeSet, ByRef SPT As List(Of SptAnalysis.BoringRecord))
 
         ' Nothing is changed when there are no borings, the index is below the first resource
         ' value, or no user codes exist.
@@ -446,7 +446,7 @@ Partial Module SoilSpringSetup
 
     End Sub
 
-    Public Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef Analysis As WallSolver, ByRef UseUserInputCodes As SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfo2, ByRef Stages As DesignSection, ByRef Nfs As SoilCodeSet, ByRef SPT As BoringRecord)
+    Public Sub SetUp_SoilSpringStrengthsSPT_DS(ByRef Analysis As WallSolver, ByRef UseUserInputCodes As SoilModule.SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfoHelper.ProjectInfo2, ByRef Stages As SummaryTableBuilder.DesignSection, ByRef Nfs As SoilCodeSet, ByRef SPT As SptAnalysis.BoringRecord)
 
         ' One TempStageCode instance is reused for every stage. Return_TempUserCode is called for
         ' stage iz before each use.
@@ -479,7 +479,7 @@ Partial Module SoilSpringSetup
     ''' <param name="Stages">Stage settings</param>
     ''' <param name="Nfs">Soil code set</param>
     ''' <param name="CPT">CPT soundings</param>
-    Public Sub SetUp_SoilSpringStrengthsCPT_DS(ByRef Analysis As WallSolver, ByRef UseUserInputCodes As SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfo2, ByRef Stages As DesignSection, ByRef Nfs As SoilCodeSet, ByRef CPT As List(Of CptSounding), ByRef SoilTypes As List(Of SoilLayer2), ByRef Stratigraphy As List(Of Boring))
+    Public Sub SetUp_SoilSpringStrengthsCPT_DS(ByRef Analysis As WallSolver, ByRef UseUserInputCodes As SoilModule.SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfoHelper.ProjectInfo2, ByRef Stages As SummaryTableBuilder.DesignSection, ByRef Nfs As SoilCodeSet, ByRef CPT As List(Of CptSounding), ByRef SoilTypes As List(Of EarthPressure.SoilLayer2), ByRef Stratigraphy As List(Of BoringHelpers.Boring))
 
         ' Unlike the SPT path, an empty list passes these checks. Setup_SoilSpringStrengthsCPT
         ' then rejects the capped index.
@@ -497,7 +497,7 @@ Partial Module SoilSpringSetup
 
     End Sub
 
-    Public Sub SetUp_SoilSpringStrengthsCPT_DS2(ByRef Analysis As WallSolver, ByRef UseUserInputCodes As SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfo2, ByRef Stages As DesignSection, ByRef Nfs As SoilCodeSet, ByRef CPT As List(Of CptSounding), ByRef SoilTypes As List(Of SoilLayer2), ByRef Stratigraphy As List(Of Boring))
+    Public Sub SetUp_SoilSpringStrengthsCPT_DS2(ByRef Analysis As WallSolver, ByRef UseUserInputCodes As SoilModule.SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfoHelper.ProjectInfo2, ByRef Stages As SummaryTableBuilder.DesignSection, ByRef Nfs As SoilCodeSet, ByRef CPT As List(Of CptSounding), ByRef SoilTypes As List(Of EarthPressure.SoilLayer2), ByRef Stratigraphy As List(Of BoringHelpers.Boring))
 
         Dim TempStageCode As New SoilCodeSet(BinaryResources.GetInt(1))
 
@@ -519,7 +519,7 @@ Partial Module SoilSpringSetup
 
     End Sub
 
-    Public Sub SetUp_SoilSpringStrengthsSPT(ByRef Analysis As WallSolver, ByRef SPT As BoringRecord, ByRef UseUserInputCodes As SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfo2, ByRef Nfs As SoilCodeSet, ByRef iz As Integer)
+    Public Sub SetUp_SoilSpringStrengthsSPT(ByRef Analysis As WallSolver, ByRef SPT As SptAnalysis.BoringRecord, ByRef UseUserInputCodes As SoilModule.SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfoHelper.ProjectInfo2, ByRef Nfs As SoilCodeSet, ByRef iz As Integer)
 
         ' Every node up to the upper bound of RES.EL is visited. Only springs active in stage iz
         ' are changed.
@@ -534,7 +534,7 @@ Partial Module SoilSpringSetup
 
     End Sub
 
-    Public Sub Setup_SoilSpringStrengthSPT(ByRef El As Double, ByRef MySoilSpring As SoilData2, ByRef SPT As BoringRecord, ByRef NwkInd As Integer, ByRef UseUserInputCodes As SoilSample, ByRef PressureMultipliers As SoilCodeSet, ByRef WT As Double, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfo2, ByRef SPTwt As Double)
+    Public Sub Setup_SoilSpringStrengthSPT(ByRef El As Double, ByRef MySoilSpring As SoilData2, ByRef SPT As SptAnalysis.BoringRecord, ByRef NwkInd As Integer, ByRef UseUserInputCodes As SoilModule.SoilSample, ByRef PressureMultipliers As SoilCodeSet, ByRef WT As Double, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfoHelper.ProjectInfo2, ByRef SPTwt As Double)
 
 
         ' z is the depth below the top of the boring. For example, TopEL 10 and El 4 give z = 6.
@@ -588,7 +588,7 @@ Partial Module SoilSpringSetup
 
     End Sub
 
-    Public Sub Setup_SoilSpringStrengthsCPT(ByRef Analysis As WallSolver, ByRef UseUserInputCodes As SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfo2, ByRef Stages As DesignSection, ByRef mcode As SoilCodeSet, ByRef CPT As List(Of CptSounding), ByRef i As Integer, ByRef SoilTypes As List(Of SoilLayer2), ByRef StageSetting As StageSettings, ByRef Borings As List(Of Boring))
+    Public Sub Setup_SoilSpringStrengthsCPT(ByRef Analysis As WallSolver, ByRef UseUserInputCodes As SoilModule.SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfoHelper.ProjectInfo2, ByRef Stages As SummaryTableBuilder.DesignSection, ByRef mcode As SoilCodeSet, ByRef CPT As List(Of CptSounding), ByRef i As Integer, ByRef SoilTypes As List(Of EarthPressure.SoilLayer2), ByRef StageSetting As StageSettings, ByRef Borings As List(Of BoringHelpers.Boring))
 
         If Stages.CPTindex < BinaryResources.GetInt(1) Then Return
         If CPT Is Nothing Then Return
@@ -604,7 +604,7 @@ Partial Module SoilSpringSetup
 
     End Sub
 
-    Public Sub SetUp_SoilSpringStrengthsCPTbase(ByRef Analysis As WallSolver, ByRef CPT As CptSounding, ByRef UseUserInputCodes As SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfo2, ByRef mcode As SoilCodeSet, ByRef iz As Integer, ByRef SoilTopElevation As Double, ByRef SoilTypes As List(Of SoilLayer2), ByRef StageSetting As StageSettings)
+    Public Sub SetUp_SoilSpringStrengthsCPTbase(ByRef Analysis As WallSolver, ByRef CPT As CptSounding, ByRef UseUserInputCodes As SoilModule.SoilSample, ByRef UseSeisProfiles As Boolean, ByRef UndrainedStrengthMultipliers As ProjectInfoHelper.ProjectInfo2, ByRef mcode As SoilCodeSet, ByRef iz As Integer, ByRef SoilTopElevation As Double, ByRef SoilTypes As List(Of EarthPressure.SoilLayer2), ByRef StageSetting As StageSettings)
 
         ' This matches the SPT loop. Only springs active in stage iz change, with AtRestV for
         ' active springs and ResultsRa for passive ones.

@@ -5,13 +5,13 @@ Partial Module SoilSpringSetup
                                            ByRef SoilSpringProperites_i As SoilData2, _
                                            ByRef cptprofile As CptSounding, _
                                            ByRef cptprofile_top As Integer, _
-                                           ByRef LeftPressureData_LevelI As SoilSample, _
+                                           ByRef LeftPressureData_LevelI As SoilModule.SoilSample, _
                                            ByRef DesignCodes As SoilCodeSet, _
                                            ByRef K0 As Double, _
                                            ByRef KasFlag As Boolean, _
-                                           ByRef parent_hp As ProjectInfo2, _
+                                           ByRef parent_hp As ProjectInfoHelper.ProjectInfo2, _
                                            ByRef psfactor As Double, _
-                                           ByRef Soils_i As List(Of SoilLayer2), _
+                                           ByRef Soils_i As List(Of EarthPressure.SoilLayer2), _
                                            ByRef BasePro As StageSettings)
 
         Dim depth As Double, YZZ As Integer
@@ -61,7 +61,7 @@ Partial Module SoilSpringSetup
     End Sub
 
     Public Sub SetUp_SoilSpringSoilTypes(ByRef RES As WallSolver, _
-                                         ByRef Soils_i As List(Of SoilLayer2), _
+                                         ByRef Soils_i As List(Of EarthPressure.SoilLayer2), _
                                          ByRef YYYY As Integer)
 
         For Counter = 0 To YYYY
@@ -89,11 +89,11 @@ Partial Module SoilSpringSetup
     End Sub
 
     Public Sub SetUp_SuSVE_ClayStrengthsAllStages(ByRef Stage_IndexLevelI As Integer _
-                                           , ByRef RES As WallSolver, ByRef Soils_i As List(Of SoilLayer2) _
+                                           , ByRef RES As WallSolver, ByRef Soils_i As List(Of EarthPressure.SoilLayer2) _
                                            , ByRef BUILDINGS_i As List(Of StageSettings) _
                                            , ByRef DesignCodes As SoilCodeSet _
                                            , ByRef UseMaxStrength As Boolean _
-                                           , ByRef K0Castings As ProjectInfo2)
+                                           , ByRef K0Castings As ProjectInfoHelper.ProjectInfo2)
 
         If Not UseMaxStrength Then
             For iii = 0 To BUILDINGS_i.Count - 1
@@ -114,10 +114,10 @@ Partial Module SoilSpringSetup
     Public Sub SetUp_SuSVE_ClayStrengths(ByRef iii As Integer _
                                          , ByRef Stage_IndexLevelI As Integer _
                                          , ByRef RES As WallSolver _
-                                         , ByRef Soils_i As List(Of SoilLayer2) _
+                                         , ByRef Soils_i As List(Of EarthPressure.SoilLayer2) _
                                          , ByRef BUILDING_i As StageSettings _
                                          , ByRef DesignCodes As SoilCodeSet _
-                                         , ByRef K0Castings As ProjectInfo2)
+                                         , ByRef K0Castings As ProjectInfoHelper.ProjectInfo2)
 
         Dim FsuFactorPlaxis As Double
 
@@ -136,10 +136,10 @@ Partial Module SoilSpringSetup
     Public Sub SetUp_SuSVE_ClayStrengths(ByRef iii As Integer _
                                          , ByRef Stage_IndexLevelI As Integer _
                                          , ByRef RES As WallSolver _
-                                         , ByRef Soils_i As List(Of SoilLayer2) _
+                                         , ByRef Soils_i As List(Of EarthPressure.SoilLayer2) _
                                          , ByRef BUILDING_i As StageSettings _
                                          , ByRef FsuFactorPlaxis As Double _
-                                         , ByRef K0Castings As ProjectInfo2)
+                                         , ByRef K0Castings As ProjectInfoHelper.ProjectInfo2)
 
         Dim YZZ, NNN As Integer
         Dim ZDIFF() As Double
@@ -204,9 +204,9 @@ Partial Module SoilSpringSetup
                                              , ByRef kai As Integer _
                                              , ByRef FsuFactorPlaxis_ As Double _
                                              , ByRef VerticalCoordinate As Double _
-                                             , ByRef Soils_i As List(Of SoilLayer2) _
+                                             , ByRef Soils_i As List(Of EarthPressure.SoilLayer2) _
                                              , ByRef BUILDING_i As StageSettings _
-                                             , ByRef K0Castings As ProjectInfo2)
+                                             , ByRef K0Castings As ProjectInfoHelper.ProjectInfo2)
 
         Dim VCoordMAX, SU_ini, SU_max As Double
 
@@ -226,12 +226,12 @@ Partial Module SoilSpringSetup
 
     End Sub
 
-    Public Sub SetUp_SoilSpringStandardProperties(ByRef BasePro As Boring, _
+    Public Sub SetUp_SoilSpringStandardProperties(ByRef BasePro As BoringHelpers.Boring, _
                                                   ByRef RES As WallSolver, _
                                                   ByRef BUILDING_i As List(Of StageSettings), _
                                                   ByRef DesignCodeData_Kas_i As FlowSettings, _
-                                                  ByRef Soils_i As List(Of SoilLayer2), _
-                                                  ByRef HPROFILE_i As DesignSection, _
+                                                  ByRef Soils_i As List(Of EarthPressure.SoilLayer2), _
+                                                  ByRef HPROFILE_i As SummaryTableBuilder.DesignSection, _
                                                   ByRef Z_1StIsActive As Boolean, _
                                                   ByRef StageCountLevelI As Integer, _
                                                   ByRef CustomCastOnRES As Boolean, _
@@ -299,12 +299,12 @@ Partial Module SoilSpringSetup
         End If
     End Sub
 
-    Public Sub SetUp_SoilSpringStandardProp_BASE(ByRef BasePro As Boring, _
+    Public Sub SetUp_SoilSpringStandardProp_BASE(ByRef BasePro As BoringHelpers.Boring, _
                                                   ByRef RES As WallSolver, _
                                                   ByRef BUILDING_i As List(Of StageSettings), _
                                                   ByRef DesignCodeData_Kas_i As FlowSettings, _
-                                                  ByRef Soils_i As List(Of SoilLayer2), _
-                                                  ByRef HPROFILE_i As DesignSection, _
+                                                  ByRef Soils_i As List(Of EarthPressure.SoilLayer2), _
+                                                  ByRef HPROFILE_i As SummaryTableBuilder.DesignSection, _
                                                   ByRef Z_1StIsActive As Boolean, _
                                                   ByRef StageCountLevelI As Integer, _
                                                   ByRef K0Castings As RetainingWall)

@@ -8,12 +8,12 @@ Partial Module SoilSpringSetup
     ''' the number of slices with a positive normal force, or -1 when a slice fails the denominator
     ''' check. The result is never below the GetDouble(8) floor applied at the end.
     ''' </summary>
-    Public Function Rx_Pass_PT(ByVal stageIndex As Integer, ByRef solver As WallSolver, ByRef options As AnalysisOptions _
-                        , ByRef direction As Integer, ByVal startY As Double, ByVal startX As Double, ByVal endPoint As DataPoint _
-                        , ByRef stage As StageSettings, ByRef otherStage As StageSettings, ByRef boringData As Boring _
+    Public Function Rx_Pass_PT(ByVal stageIndex As Integer, ByRef solver As WallSolver, ByRef options As FlowBoundaryHelpers.AnalysisOptions _
+                        , ByRef direction As Integer, ByVal startY As Double, ByVal startX As Double, ByVal endPoint As GraphDrawing2.DataPoint _
+                        , ByRef stage As StageSettings, ByRef otherStage As StageSettings, ByRef boringData As BoringHelpers.Boring _
                         , ByVal factorK As Double, ByVal sliceWidth As Double, ByVal factorM As Double _
-                        , ByRef sliceCount As Integer, ByRef soilLayers As List(Of SoilLayer2), ByRef codeSet As SoilCodeSet _
-                        , ByRef section As DesignSection, ByRef flag As Boolean, ByRef wall As RetainingWall, ByRef project As ProjectModel _
+                        , ByRef sliceCount As Integer, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef codeSet As SoilCodeSet _
+                        , ByRef section As SummaryTableBuilder.DesignSection, ByRef flag As Boolean, ByRef wall As RetainingWall, ByRef project As ProjectModel _
                         ) As Double
 
         Dim totalForce As Double

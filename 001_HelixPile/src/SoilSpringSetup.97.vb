@@ -9,7 +9,7 @@ Imports DeepExCloud
 Imports System.Data
 
 Partial Module SoilSpringSetup
-    Public Sub SetUP_AllStageStatistics(ByRef AllSlices As List(Of StageSettings), ByVal NumberOfLoadFactors As Integer, ByRef AllSupports As List(Of Support), ByVal CrossSupports As Boolean)
+    Public Sub SetUP_AllStageStatistics(ByRef AllSlices As List(Of StageSettings), ByVal NumberOfLoadFactors As Integer, ByRef AllSupports As List(Of SoilReinforcement.Support), ByVal CrossSupports As Boolean)
         Dim i As Integer, j As Integer
         Dim numofsupports As Integer = AllSupports.Count - 1
 
@@ -57,7 +57,7 @@ Partial Module SoilSpringSetup
         End If
     End Sub
 
-    Public Sub CALC_StageStatistics(ByRef AllSlices As List(Of StageSettings), ByRef InputData As WallSolver, ByRef AllSupports As List(Of Support), i As Integer, ByRef UseExtForces As Boolean, ByRef L As LogFile, ByRef FEM As DesignSection)
+    Public Sub CALC_StageStatistics(ByRef AllSlices As List(Of StageSettings), ByRef InputData As WallSolver, ByRef AllSupports As List(Of SoilReinforcement.Support), i As Integer, ByRef UseExtForces As Boolean, ByRef L As LogFile, ByRef FEM As SummaryTableBuilder.DesignSection)
         Dim loopto As Integer = AllSlices.Count - 1
         Dim k As Integer
         Dim SupLoopTo As Integer = AllSupports.Count - 1

@@ -56,7 +56,7 @@ Friend Module SoilStressUpdater
         Dim QStress As Double
         Dim ExtraParameterA As Double
         Dim ExtraParameterB As Double
-        Dim FailurePoint As DataPoint
+        Dim FailurePoint As GraphDrawing2.DataPoint
         Dim FrictionAngle As Double
         Dim SaturatedUnitWeight As Double
         Dim PoissonRatio As Double
@@ -66,7 +66,7 @@ Friend Module SoilStressUpdater
     ''' Order matters here. PStress and QStress need the normal and shear increments. FindFailurePt
     ''' needs PStress and QStress. ElementSettlement then reads FailurePoint and ElasticModulus.
     ''' </summary>
-    Sub SetSoilElemIncrement(ByRef soilcol As SoilElement, ByRef x1 As Double, ByRef y1 As Double, ByRef SVE_col As Boring, ByRef Gamma_water As Double, ByRef ELs As List(Of SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As DesignSection, ByRef FEsubs As SettlementCalculator, ByRef ConsiderConsolidation As Boolean, ByRef fr0 As Boolean, ByRef PorePressureSetting_Return As Integer, UL As Integer, qULT As Double, ByRef GlobalSoils As List(Of SoilLayer2))
+    Sub SetSoilElemIncrement(ByRef soilcol As SoilElement, ByRef x1 As Double, ByRef y1 As Double, ByRef SVE_col As BoringHelpers.Boring, ByRef Gamma_water As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As SummaryTableBuilder.DesignSection, ByRef FEsubs As SettlementCalculator, ByRef ConsiderConsolidation As Boolean, ByRef fr0 As Boolean, ByRef PorePressureSetting_Return As Integer, UL As Integer, qULT As Double, ByRef GlobalSoils As List(Of EarthPressure.SoilLayer2))
         ' OverburdenStress ends up holding the vertical increase caused by the footing loads at
         ' this point, not the geostatic stress. ElementSettlement receives it as y_addtl.
         soilcol.OverburdenStress = FEsubs.StressSzIncreaseAtPoint(x1, y1, soilcol.Depth, SVE_col, Gamma_water, ELs, PointLoads, ELStress, expr, fr0, PorePressureSetting_Return)
@@ -99,7 +99,7 @@ Friend Module SoilStressUpdater
     ''' Stores the vertical stress increase under the ultimate load in StressZIncrement.
     ''' ElementSettlement later uses it as the break point between its two stiffness segments.
     ''' </summary>
-    Sub SetQultVerticalStressConditions(ByRef soilcol As SoilElement, ByRef x1 As Double, ByRef y1 As Double, ByRef SVE_col As Boring, ByRef Gamma_water As Double, ByRef ELs As List(Of SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As DesignSection, ByRef FEsubs As SettlementCalculator, ByRef ConsiderConsolidation As Boolean, ByRef PorePressureSetting_Return As Integer, ByVal QultDirection As Double, ByRef ELLoading_EL As Double, ByRef Ksurcharge As Double, ByRef Gammasurcharge As Double)
+    Sub SetQultVerticalStressConditions(ByRef soilcol As SoilElement, ByRef x1 As Double, ByRef y1 As Double, ByRef SVE_col As BoringHelpers.Boring, ByRef Gamma_water As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As SummaryTableBuilder.DesignSection, ByRef FEsubs As SettlementCalculator, ByRef ConsiderConsolidation As Boolean, ByRef PorePressureSetting_Return As Integer, ByVal QultDirection As Double, ByRef ELLoading_EL As Double, ByRef Ksurcharge As Double, ByRef Gammasurcharge As Double)
         soilcol.StressZIncrement = FEsubs.StressSzIncreaseAtPoint(x1, y1, soilcol.Depth, SVE_col, Gamma_water, ELs, PointLoads, ELStress, expr, ConsiderConsolidation, PorePressureSetting_Return)
         ' Callers pass QultDirection as CDbl of a Boolean. VB converts True to -1 and False to 0,
         ' so this test sees those two values.
@@ -124,7 +124,7 @@ Friend Module SoilStressUpdater
         ''' bearing capacity, and the footing settlement is recomputed at each step. Return_Qult and
         ''' GammaW are written back to the caller.
         ''' </summary>
-        Public Function SetPQresponse(ByRef base As Footing, ByRef UserCode As Integer, ByRef x As Double, ByRef y As Double, ByRef ELs As List(Of SoilLayer2), ByRef Return_Qult As Double, ByRef GammaW As Double, ByRef expr As DesignSection, ByRef ConsiderConsolidation As Boolean, ByRef PorePressureSetting_Return As Integer, ByVal UL As Integer, Optional ByRef Dx As Integer = 20) As PYCurve
+        Public Function SetPQresponse(ByRef base As FootingModule.Footing, ByRef UserCode As Integer, ByRef x As Double, ByRef y As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef Return_Qult As Double, ByRef GammaW As Double, ByRef expr As SummaryTableBuilder.DesignSection, ByRef ConsiderConsolidation As Boolean, ByRef PorePressureSetting_Return As Integer, ByVal UL As Integer, Optional ByRef Dx As Integer = 20) As PYCurve
             Dim UserCodeSoil As New SoilCodeSet
             Dim soilIndex As Integer = expr.Return_UserCodeIndex
             SoilCodeDefaults.Reset_SoilCode(UserCodeSoil)
@@ -198,7 +198,7 @@ Friend Module SoilStressUpdater
         ''' Lateral stiffness from the soil's E and Poisson's ratio at base elevation. It is linear
         ''' in ElasticModulus, and Poisson's ratio enters only through the three bracketed factors.
         ''' </summary>
-        Public Function SetLateralK(ByRef base As Footing, ByRef UserCode As Integer, ByRef x As Double, ByRef y As Double, ByRef ELs As List(Of SoilLayer2), ByRef expr As DesignSection) As Double
+        Public Function SetLateralK(ByRef base As FootingModule.Footing, ByRef UserCode As Integer, ByRef x As Double, ByRef y As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef expr As SummaryTableBuilder.DesignSection) As Double
             Dim UserCodeSoil As New SoilCodeSet
             Dim soilIndex As Integer = expr.Return_UserCodeIndex()
             SoilCodeDefaults.Reset_SoilCode(UserCodeSoil)
@@ -214,7 +214,7 @@ Friend Module SoilStressUpdater
         ''' baseLoad times its area. delx sets the target cell size, and RoundSig sets the minimum
         ''' number of divisions per side.
         ''' </summary>
-        Public Function GenerateListOfFootingPointLoads(ByRef base As Footing, ByRef baseLoad As Double, ByRef delx As Double, ByRef dely As Double, ByRef RoundSig As Integer) As List(Of PointLoad)
+        Public Function GenerateListOfFootingPointLoads(ByRef base As FootingModule.Footing, ByRef baseLoad As Double, ByRef delx As Double, ByRef dely As Double, ByRef RoundSig As Integer) As List(Of PointLoad)
             Dim tempFP As New List(Of PointLoad)
             Dim baseCornersZatBase As Double()
             Dim baseCornersXtoY As Double()
@@ -302,7 +302,7 @@ Friend Module SoilStressUpdater
         ''' ultimate loads. The second pass applies the current loads and sums the element
         ''' settlements.
         ''' </summary>
-        Public Function SettlementFromLoadList(ByRef UserCode As Integer, ByRef x1 As Double, ByRef y1 As Double, ByRef SoilCol As Boring, ByRef ELs As List(Of SoilLayer2), ByRef foundPointLoads_base As List(Of PointLoad), ByRef ELBottom As Double, ByRef expr As DesignSection, ByRef NA As SoilCodeSet, ByRef qultPointLoads As List(Of PointLoad), ByRef ConsiderConsolidation As Boolean, ByRef PorePressureSetting_Return As Integer, ByVal MultiplyLoads As Boolean, ByRef baseEL As Double, ByRef baseMinDim As Double, ByRef qultLoad As Double, ByVal UL As Integer, ByRef MultiplyinDepthLoad As Double) As Double
+        Public Function SettlementFromLoadList(ByRef UserCode As Integer, ByRef x1 As Double, ByRef y1 As Double, ByRef SoilCol As BoringHelpers.Boring, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef foundPointLoads_base As List(Of PointLoad), ByRef ELBottom As Double, ByRef expr As SummaryTableBuilder.DesignSection, ByRef NA As SoilCodeSet, ByRef qultPointLoads As List(Of PointLoad), ByRef ConsiderConsolidation As Boolean, ByRef PorePressureSetting_Return As Integer, ByVal MultiplyLoads As Boolean, ByRef baseEL As Double, ByRef baseMinDim As Double, ByRef qultLoad As Double, ByVal UL As Integer, ByRef MultiplyinDepthLoad As Double) As Double
             Dim ModReturnUndrained As Boolean = CBool(BinaryResources.GetInt(0))
             Dim YtopSurf As Double = SurfaceCalculations.Y_SurfaceGeneral(UserCode, x1, expr)
             Dim TEMPSOILZ As New List(Of SoilElement)
@@ -342,7 +342,7 @@ Friend Module SoilStressUpdater
         ''' Correction factor for the hyperbolic virgin settlement. The modulus ratio defaults to a
         ''' fixed value when ElasticModulus is not above the threshold.
         ''' </summary>
-        Public Function ExpSoilModelCorrectionFE(ByRef Uf As Double, ByRef soilColtemp As SoilElement, ByRef GlobalSoils As List(Of SoilLayer2)) As Double
+        Public Function ExpSoilModelCorrectionFE(ByRef Uf As Double, ByRef soilColtemp As SoilElement, ByRef GlobalSoils As List(Of EarthPressure.SoilLayer2)) As Double
             Dim tempSet01 As Double = BinaryResources.GetDouble(9)
             Dim tempPRur As Double
             If soilColtemp.ElasticModulus > BinaryResources.GetDouble(8) Then
@@ -404,7 +404,7 @@ Friend Module SoilStressUpdater
         ''' One group of elements per boring layer, from EL(j) down to the next elevation, plus one
         ''' extra slab below the deepest boring elevation.
         ''' </summary>
-        Public Function SetListOfSoilsColElements(ByRef UserCode As Integer, ByRef x1 As Double, ByRef y1 As Double, ByRef SoilCol As Boring, ByRef ELBottom As Double, ByRef expr As DesignSection, ByRef ELs As List(Of SoilLayer2), ByRef TempNA As SoilCodeSet) As List(Of SoilElement)
+        Public Function SetListOfSoilsColElements(ByRef UserCode As Integer, ByRef x1 As Double, ByRef y1 As Double, ByRef SoilCol As BoringHelpers.Boring, ByRef ELBottom As Double, ByRef expr As SummaryTableBuilder.DesignSection, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef TempNA As SoilCodeSet) As List(Of SoilElement)
             Dim YzeroLn As Double
             Dim tempList As New List(Of SoilElement)
             Dim x As Integer = SoilCol.Nlayers
@@ -426,7 +426,7 @@ Friend Module SoilStressUpdater
         ''' Splits one layer into slabs of roughly ElementHeight. Nothing is added when ELTop is not
         ''' above ELbottom.
         ''' </summary>
-        Private Sub AddSoilColElementsToList(ByRef UserCode As Integer, ByRef x1 As Double, ByRef y1 As Double, ByRef ELs As List(Of SoilLayer2), ByRef tempList As List(Of SoilElement), ByRef ELTop As Double, ByRef ELbottom As Double, ByRef SoilNtv As Integer, ByRef SoilCol As Boring, ByRef expr As DesignSection, ByRef TempNA As SoilCodeSet)
+        Private Sub AddSoilColElementsToList(ByRef UserCode As Integer, ByRef x1 As Double, ByRef y1 As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef tempList As List(Of SoilElement), ByRef ELTop As Double, ByRef ELbottom As Double, ByRef SoilNtv As Integer, ByRef SoilCol As BoringHelpers.Boring, ByRef expr As SummaryTableBuilder.DesignSection, ByRef TempNA As SoilCodeSet)
             Dim ELdiff = ELTop - ELbottom
             If ELdiff > BinaryResources.GetDouble(8) Then
                 Dim ELsteps As Integer
@@ -481,7 +481,7 @@ Friend Module SoilStressUpdater
         ''' Vertical stress increase at (x1, y1, z1) from all loads above the point. A null or empty
         ''' list returns the resource constant.
         ''' </summary>
-        Public Function StressSzIncreaseAtPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef z1 As Double, ByRef SVE_col As Boring, ByRef Gamma_PW As Double, ByRef ELs As List(Of SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As DesignSection, ByVal fr0 As Boolean, ByVal PorePressureSetting_Return As Integer) As Double
+        Public Function StressSzIncreaseAtPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef z1 As Double, ByRef SVE_col As BoringHelpers.Boring, ByRef Gamma_PW As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As SummaryTableBuilder.DesignSection, ByVal fr0 As Boolean, ByVal PorePressureSetting_Return As Integer) As Double
             If PointLoads Is Nothing Then Return BinaryResources.GetDouble(8)
             If PointLoads.Count = 0 Then Return BinaryResources.GetDouble(8)
             Dim IncSd As Double
@@ -530,7 +530,7 @@ Friend Module SoilStressUpdater
         ''' Horizontal x stress increase. Offsetdirection selects all loads, or only the loads lying
         ''' on one side of x1.
         ''' </summary>
-        Public Function StressSxIncreaseAtPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef z1 As Double, ByRef SVE_col As Boring, ByRef Gamma_PW As Double, ByRef ELs As List(Of SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As DesignSection, ByVal Offsetdirection As Integer, ByRef PorePressureSetting_Return As Integer) As Double
+        Public Function StressSxIncreaseAtPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef z1 As Double, ByRef SVE_col As BoringHelpers.Boring, ByRef Gamma_PW As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As SummaryTableBuilder.DesignSection, ByVal Offsetdirection As Integer, ByRef PorePressureSetting_Return As Integer) As Double
             If PointLoads Is Nothing Then Return BinaryResources.GetDouble(8)
             If PointLoads.Count = 0 Then Return BinaryResources.GetDouble(8)
             Dim IncSd As Double
@@ -614,7 +614,7 @@ Friend Module SoilStressUpdater
             Return IncSd
         End Function
 
-        Public Function StressSyIncreaseAtPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef z1 As Double, ByRef SVE_col As Boring, ByRef Gamma_PW As Double, ByRef ELs As List(Of SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As DesignSection, ByRef Offsetdirection As Integer, ByRef PorePressureSetting_Return As Integer) As Double
+        Public Function StressSyIncreaseAtPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef z1 As Double, ByRef SVE_col As BoringHelpers.Boring, ByRef Gamma_PW As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As SummaryTableBuilder.DesignSection, ByRef Offsetdirection As Integer, ByRef PorePressureSetting_Return As Integer) As Double
             If PointLoads Is Nothing Then Return BinaryResources.GetDouble(8)
             If PointLoads.Count = 0 Then Return BinaryResources.GetDouble(8)
             Dim IncSd As Double
@@ -704,7 +704,7 @@ Friend Module SoilStressUpdater
         ''' The shear increases use only the Mindlin solution, with no offset direction or
         ''' pore-pressure setting.
         ''' </summary>
-        Public Function StressTxyIncreaseAtPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef z1 As Double, ByRef SVE_col As Boring, ByRef Gamma_PW As Double, ByRef ELs As List(Of SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As DesignSection) As Double
+        Public Function StressTxyIncreaseAtPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef z1 As Double, ByRef SVE_col As BoringHelpers.Boring, ByRef Gamma_PW As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As SummaryTableBuilder.DesignSection) As Double
             If PointLoads Is Nothing Then Return BinaryResources.GetDouble(8)
             If PointLoads.Count = 0 Then Return BinaryResources.GetDouble(8)
             Dim IncSd As Double
@@ -722,7 +722,7 @@ Friend Module SoilStressUpdater
             Return IncSd
         End Function
 
-        Public Function StressTyzIncreaseAtPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef z1 As Double, ByRef SVE_col As Boring, ByRef Gamma_PW As Double, ByRef ELs As List(Of SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As DesignSection) As Double
+        Public Function StressTyzIncreaseAtPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef z1 As Double, ByRef SVE_col As BoringHelpers.Boring, ByRef Gamma_PW As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As SummaryTableBuilder.DesignSection) As Double
             If PointLoads Is Nothing Then Return BinaryResources.GetDouble(8)
             If PointLoads.Count = 0 Then Return BinaryResources.GetDouble(8)
             Dim IncSd As Double
@@ -740,7 +740,7 @@ Friend Module SoilStressUpdater
             Return IncSd
         End Function
 
-        Public Function StressTzxIncreaseAtPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef z1 As Double, ByRef SVE_col As Boring, ByRef Gamma_PW As Double, ByRef ELs As List(Of SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As DesignSection) As Double
+        Public Function StressTzxIncreaseAtPoint(ByRef x1 As Double, ByRef y1 As Double, ByRef z1 As Double, ByRef SVE_col As BoringHelpers.Boring, ByRef Gamma_PW As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2), ByRef PointLoads As List(Of PointLoad), ByRef ELStress As Double, ByRef expr As SummaryTableBuilder.DesignSection) As Double
             If PointLoads Is Nothing Then Return BinaryResources.GetDouble(8)
             If PointLoads.Count = 0 Then Return BinaryResources.GetDouble(8)
             Dim IncSd As Double
@@ -762,7 +762,7 @@ Friend Module SoilStressUpdater
         ''' Settlement of one slab for a vertical increase y_addtl. Recompression stiffness applies
         ''' up to the preconsolidation stress, and the virgin model applies beyond it.
         ''' </summary>
-        Public Function ElementSettlement(ByRef soilcol As SoilElement, ByRef y_addtl As Double, ByRef expr As ProjectInfo2, ByRef Soils As SoilLayer2, ByRef ConsiderConsolidation As Boolean, ByRef UL As Integer, ByRef qult As Double, ByRef ELs As List(Of SoilLayer2)) As Double
+        Public Function ElementSettlement(ByRef soilcol As SoilElement, ByRef y_addtl As Double, ByRef expr As ProjectInfoHelper.ProjectInfo2, ByRef Soils As EarthPressure.SoilLayer2, ByRef ConsiderConsolidation As Boolean, ByRef UL As Integer, ByRef qult As Double, ByRef ELs As List(Of EarthPressure.SoilLayer2)) As Double
             Dim YZLsigrel As Double = soilcol.EffectiveStress + y_addtl
             ' A final effective stress below the threshold gives the resource constant instead of
             ' a settlement.
@@ -829,7 +829,7 @@ Friend Module SoilStressUpdater
         ''' Example: a stress increase of 100 kPa over a 0.5 m slab with E = 20000 kPa and Scale 1
         ''' gives 0.0025. An E at or below the threshold returns the constant instead of dividing.
         ''' </summary>
-        Public Function DeltaElastic(ByRef soilcol As SoilElement, ByRef E As Double, ByRef dSig As Double, ByRef expr As ProjectInfo2) As Double
+        Public Function DeltaElastic(ByRef soilcol As SoilElement, ByRef E As Double, ByRef dSig As Double, ByRef expr As ProjectInfoHelper.ProjectInfo2) As Double
             If E > BinaryResources.GetDouble(8) Then
                 DeltaElastic = dSig * soilcol.LayerThickness / E * expr.Scale
             Else
@@ -845,7 +845,7 @@ Friend Module SoilStressUpdater
             Return BinaryResources.GetDouble(1727) * poisson ^ BinaryResources.GetDouble(15) + BinaryResources.GetDouble(1728) * poisson ^ BinaryResources.GetDouble(43) - BinaryResources.GetDouble(1729) * poisson ^ BinaryResources.GetDouble(11) + BinaryResources.GetDouble(1730) * poisson + BinaryResources.GetDouble(1731)
         End Function
 
-        Public Sub SetSoilColE(ByRef soilcol As SoilElement, ByRef loadEttl As SoilLayer2, ByRef SigF As Double)
+        Public Sub SetSoilColE(ByRef soilcol As SoilElement, ByRef loadEttl As EarthPressure.SoilLayer2, ByRef SigF As Double)
             Select Case loadEttl.Model
                 ' Case 0 is tested first, so model 0 keeps a constant E even if the second case
                 ' would also match.
@@ -909,7 +909,7 @@ Friend Module SoilStressUpdater
         ''' with the failure line. When the path has no defined or usable slope, it falls back to
         ''' the failure stress at PStress.
         ''' </summary>
-        Public Function FindFailurePt(ByRef SoilCol As SoilElement, ByRef UseAbsvalueofL As Boolean) As DataPoint
+        Public Function FindFailurePt(ByRef SoilCol As SoilElement, ByRef UseAbsvalueofL As Boolean) As GraphDrawing2.DataPoint
             Dim tempPFR As DataPoint
             Dim BasicPFR As Double
             ' Exact equality avoids dividing by zero in the slope below.

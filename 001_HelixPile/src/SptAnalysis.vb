@@ -16,7 +16,7 @@ Friend Module SptAnalysis
         Public Const SafetyHammerCode As String = "SH"
         Public Const UnknownHammerCode As String = "UNK"
 
-        Public Sub New(ByRef info As ProjectInfo2)
+        Public Sub New(ByRef info As ProjectInfoHelper.ProjectInfo2)
             Me.UnitFactor = BinaryResources.GetDouble(616)
             If info.UnitSystem = BinaryResources.GetInt(3) Then
                 Me.UnitFactor = BinaryResources.GetDouble(358)
@@ -50,7 +50,7 @@ Friend Module SptAnalysis
             Me.ParameterC(soilType) = BinaryResources.GetDouble(96)
         End Sub
 
-        Public Sub ModifyUnits(ByRef U As UnitConversion)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion)
             Me.UnitFactor *= U.SectionModulus
             If Me.Qmax IsNot Nothing AndAlso Me.Qmax.Count > BinaryResources.GetInt(1) Then
                 Dim firstIndex As Integer = BinaryResources.GetInt(1)
@@ -295,7 +295,7 @@ Friend Module SptAnalysis
             Me.Points(i).RQD = rqd
         End Sub
 
-        Public Sub ConvertUnits(ByRef conversion As UnitConversion, ByRef roundValues As Boolean)
+        Public Sub ConvertUnits(ByRef conversion As ModMain.UnitConversion, ByRef roundValues As Boolean)
             Dim i As Integer
             Dim j As Integer
             Dim lastIndex As Integer
@@ -453,7 +453,7 @@ Friend Module SptAnalysis
         End Function
 
 
-        Public Function GetLowBearingPressure(ByRef stageIndex As Integer, ByRef section As DesignSection, ByRef stage As StageSettings, ByRef boringData As Boring, ByRef soils As List(Of SoilLayer2), ByRef codeSet As SoilCodeSet, ByRef bearing As SPT_Bearing_Analysis, ByRef elevation As Double, ByRef xPosition As Double, divisions As Double, length As Double, ByRef sideFlag As Boolean, ByRef recomputeStress As Boolean, ByRef averageModulus As Double, ByRef averageShearModulus As Double, ByRef lowSpt As Double, ByRef formula As FractionBuilder, ByRef codeType As Integer, ByRef averageEurRatio As Double, ByRef project As ProjectModel) As Double
+        Public Function GetLowBearingPressure(ByRef stageIndex As Integer, ByRef section As SummaryTableBuilder.DesignSection, ByRef stage As StageSettings, ByRef boringData As BoringHelpers.Boring, ByRef soils As List(Of EarthPressure.SoilLayer2), ByRef codeSet As SoilCodeSet, ByRef bearing As SPT_Bearing_Analysis, ByRef elevation As Double, ByRef xPosition As Double, divisions As Double, length As Double, ByRef sideFlag As Boolean, ByRef recomputeStress As Boolean, ByRef averageModulus As Double, ByRef averageShearModulus As Double, ByRef lowSpt As Double, ByRef formula As FractionBuilder, ByRef codeType As Integer, ByRef averageEurRatio As Double, ByRef project As ProjectModel) As Double
             Dim count As Integer = CInt(divisions)
             Dim sptValues(count) As Double
             Dim depths(count) As Double
@@ -556,7 +556,7 @@ Friend Module SptAnalysis
             ReDim Preserve records(lastIndex - BinaryResources.GetInt(0))
         End Sub
 
-        Public Function SetFrictionAtElevation(ByRef depth As Double, ByRef soil As SoilLayer2, ByRef verticalStress As Double, ByRef codeSet As SoilCodeSet, ByRef method As Integer, ByRef flag As Boolean, ByRef info As ProjectInfo2, ByRef formula As FractionBuilder, ByRef sptUsed As Double, ByRef sptCorrected As Double, ByRef value As Double, Optional ByRef mode As Integer = 0) As Double
+        Public Function SetFrictionAtElevation(ByRef depth As Double, ByRef soil As EarthPressure.SoilLayer2, ByRef verticalStress As Double, ByRef codeSet As SoilCodeSet, ByRef method As Integer, ByRef flag As Boolean, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef formula As FractionBuilder, ByRef sptUsed As Double, ByRef sptCorrected As Double, ByRef value As Double, Optional ByRef mode As Integer = 0) As Double
             Dim frictionAngle As Double = soil.FrictionAngle
             If System.Linq.Enumerable.Count(Me.Points) <> 0 Then
                 Dim spt As Double = Me.GetSPTatDepth(depth)
@@ -569,7 +569,7 @@ Friend Module SptAnalysis
             Return frictionAngle
         End Function
 
-        Public Shared Sub SetEffectiveCohesionMudstonesEtc(ByRef soil As SoilLayer2, ByRef spt As Integer, ByRef info As ProjectInfo2, ByRef codeSet As SoilCodeSet, ByRef cohesion As Double)
+        Public Shared Sub SetEffectiveCohesionMudstonesEtc(ByRef soil As EarthPressure.SoilLayer2, ByRef spt As Integer, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef codeSet As SoilCodeSet, ByRef cohesion As Double)
             Dim value As Double = cohesion
             If soil.SoilType = BinaryResources.GetInt(15) Or soil.SoilType = BinaryResources.GetInt(16) Then
                 If soil.Name.ToLower.Contains(TextDecoder.Decode("", 58815)) Or soil.Description.ToLower.Contains(TextDecoder.Decode("", 58815)) Then
@@ -591,7 +591,7 @@ Friend Module SptAnalysis
             End If
         End Sub
 
-        Function SetUndrainedStrengthAtElevation(ByRef depth As Double, ByRef soil As SoilLayer2, ByRef verticalStress As Double, ByRef codeSet As SoilCodeSet, ByRef formula As FractionBuilder, ByRef info As ProjectInfo2) As Double
+        Function SetUndrainedStrengthAtElevation(ByRef depth As Double, ByRef soil As EarthPressure.SoilLayer2, ByRef verticalStress As Double, ByRef codeSet As SoilCodeSet, ByRef formula As FractionBuilder, ByRef info As ProjectInfoHelper.ProjectInfo2) As Double
             Dim spt As Double = Me.GetSPTatDepth(depth)
             If soil.SoilType = BinaryResources.GetInt(0) Then
 
@@ -606,12 +606,12 @@ Friend Module SptAnalysis
             End If
         End Function
 
-        Public Function SetElasticityAtElevation(ByRef depth As Double, ByRef soil As SoilLayer2, ByRef verticalStress As Double, ByRef codeSet As SoilCodeSet) As Double
+        Public Function SetElasticityAtElevation(ByRef depth As Double, ByRef soil As EarthPressure.SoilLayer2, ByRef verticalStress As Double, ByRef codeSet As SoilCodeSet) As Double
             Dim spt As Double = Me.GetSPTatDepth(depth)
             Return SetElasticityAtElevationSPTvalue(spt, soil, verticalStress, codeSet)
         End Function
 
-        Public Shared Function SetElasticityAtElevationSPTvalue(ByRef spt As Double, ByRef soil As SoilLayer2, ByRef verticalStress As Double, ByRef codeSet As SoilCodeSet) As Double
+        Public Shared Function SetElasticityAtElevationSPTvalue(ByRef spt As Double, ByRef soil As EarthPressure.SoilLayer2, ByRef verticalStress As Double, ByRef codeSet As SoilCodeSet) As Double
             Dim modulus As Double = soil.ElasticModulus
             Dim soilType As Integer = soil.SoilType
             Dim apolloniaModulus As Double
@@ -648,7 +648,7 @@ Friend Module SptAnalysis
             Return modulus
         End Function
 
-        Public Function SetElasticityFromSPT(ByRef soilType As Integer, ByRef sptValue As Double, ByRef info As ProjectInfo2) As Double
+        Public Function SetElasticityFromSPT(ByRef soilType As Integer, ByRef sptValue As Double, ByRef info As ProjectInfoHelper.ProjectInfo2) As Double
             Dim modulus As Double
             Dim SPT As Double = sptValue
             Dim apolloniaModulus As Double
@@ -674,7 +674,7 @@ Friend Module SptAnalysis
             Return modulus
         End Function
 
-        Public Sub SetLateralAnalysisParametersAtElevation(ByRef soil As SoilLayer2, ByRef unitSystem As Integer)
+        Public Sub SetLateralAnalysisParametersAtElevation(ByRef soil As EarthPressure.SoilLayer2, ByRef unitSystem As Integer)
             Select Case soil.SoilType
                 Case 0
                     soil.kReese = EarthPressure.Estimate_KreeseFromFrictionAngle(soil.FrictionAngle, BinaryResources.GetDouble(8), unitSystem)
@@ -708,7 +708,7 @@ Friend Module SptAnalysis
         End Sub
 
 
-        Public Function SetOCRatElevation(ByRef depth As Double, ByRef soil As SoilLayer2, verticalStress As Double, ByRef spt As Double, ByRef currentStress As Double, ByRef info As ProjectInfo2) As Double
+        Public Function SetOCRatElevation(ByRef depth As Double, ByRef soil As EarthPressure.SoilLayer2, verticalStress As Double, ByRef spt As Double, ByRef currentStress As Double, ByRef info As ProjectInfoHelper.ProjectInfo2) As Double
             Dim ocr As Double
             Dim sptAtDepth As Double = Me.GetSPTatDepth(depth)
             spt = sptAtDepth
@@ -730,7 +730,7 @@ Friend Module SptAnalysis
         End Function
 
 
-        Public Function GetAverageSPTfrom_EL1_To_EL2(ByRef boringData As Boring, ByRef fromDepth As Double, ByRef toDepth As Double) As Double
+        Public Function GetAverageSPTfrom_EL1_To_EL2(ByRef boringData As BoringHelpers.Boring, ByRef fromDepth As Double, ByRef toDepth As Double) As Double
             Dim topElevation As Double = boringData.Layers(BinaryResources.GetInt(0)).EL
             Dim spt As Double
             Dim loopTo As Integer = BinaryResources.GetInt(16)
@@ -840,7 +840,7 @@ Friend Module SptAnalysis
     End Class
 
     Public Class SoilSptAveraging
-        Public Shared Sub AssignSPTaveragesToSoil(ByRef project As ProjectModel, ByRef soils As List(Of SoilLayer2))
+        Public Shared Sub AssignSPTaveragesToSoil(ByRef project As ProjectModel, ByRef soils As List(Of EarthPressure.SoilLayer2))
             If project.SptRecords Is Nothing OrElse project.SptRecords.Count = 0 Then
                 Exit Sub
             End If

@@ -9,7 +9,7 @@ Partial Module StageArrayUtils
     ''' <summary>
     ''' 阶段删除2主程序
     ''' </summary>
-    Public Sub DeleteStage(ByVal a As Integer, ByRef b As DesignSection, ByRef c As ProjectModel)
+    Public Sub DeleteStage(ByVal a As Integer, ByRef b As SummaryTableBuilder.DesignSection, ByRef c As ProjectModel)
         Dim [aS] As Integer = b.GetNumberOfStages
 
         If [aS] <= 1 Then Exit Sub

@@ -9,7 +9,7 @@ Partial Module StageArrayUtils
 
 
 
-    Public Sub Del_Stage_Surcharges(ByRef Surcharges As List(Of Surcharge), ByVal DeleteStage As Integer, ByVal WallIndex As Integer)
+    Public Sub Del_Stage_Surcharges(ByRef Surcharges As List(Of SurchargeCalculations.Surcharge), ByVal DeleteStage As Integer, ByVal WallIndex As Integer)
         If Surcharges.Count = 0 Then Return
 
         For i = 0 To Surcharges.Count - 1
@@ -20,7 +20,7 @@ Partial Module StageArrayUtils
 
     End Sub
 
-    Public Sub InsertStage(ByVal InsertStage As Integer, ByRef MyFND As DesignSection, ByRef myFoundation As ProjectModel)
+    Public Sub InsertStage(ByVal InsertStage As Integer, ByRef MyFND As SummaryTableBuilder.DesignSection, ByRef myFoundation As ProjectModel)
 
         MyFND.Nstages = MyFND.GetNumberOfStages()
         Dim UpperStage As Integer = MyFND.Nstages
@@ -232,7 +232,7 @@ Partial Module StageArrayUtils
     End Sub
 
 
-    Public Sub Copy_Surface(ByRef SurfaceFrom() As DataPoint, ByRef SurfaceTo() As DataPoint)
+    Public Sub Copy_Surface(ByRef SurfaceFrom() As GraphDrawing2.DataPoint, ByRef SurfaceTo() As GraphDrawing2.DataPoint)
         Dim i, NumPoints As Integer
         NumPoints = SurfaceFrom.GetUpperBound(0)
         If NumPoints < 0 Then Exit Sub
@@ -243,13 +243,13 @@ Partial Module StageArrayUtils
         Next
     End Sub
 
-    Public Sub CopyStage_Surcharges(ByRef SurchargeList As List(Of Surcharge), ByVal StageFrom As Integer, ByVal StageTo As Integer)
+    Public Sub CopyStage_Surcharges(ByRef SurchargeList As List(Of SurchargeCalculations.Surcharge), ByVal StageFrom As Integer, ByVal StageTo As Integer)
         For i = 0 To SurchargeList.Count - 1
             SurchargeList(i).CopyStage(StageFrom, StageTo)
         Next
     End Sub
 
-    Public Sub PasteStage(ByVal StageFrom As Integer, ByVal StageTo As Integer, ByRef MyFND As DesignSection, ByRef myFoundation As ProjectModel)
+    Public Sub PasteStage(ByVal StageFrom As Integer, ByVal StageTo As Integer, ByRef MyFND As SummaryTableBuilder.DesignSection, ByRef myFoundation As ProjectModel)
         Dim w, i As Integer
         If StageFrom = StageTo Then Exit Sub
         Try
@@ -346,7 +346,7 @@ Partial Module StageArrayUtils
     End Sub
 
 
-    Public Sub Recheck_Stages(ByRef JobSite As ProjectInfo2, ByRef MyFND As DesignSection, ByRef myFoundation As ProjectModel)
+    Public Sub Recheck_Stages(ByRef JobSite As ProjectInfoHelper.ProjectInfo2, ByRef MyFND As SummaryTableBuilder.DesignSection, ByRef myFoundation As ProjectModel)
         Dim i As Integer
 
 

@@ -59,7 +59,7 @@ Partial Module StageArrayUtils
     ''' An empty support list is left untouched. For each support, every per-stage array is grown so
     ''' that stageIndex becomes a valid index.
     ''' </summary>
-    Public Sub AddStageForSupports(ByRef supports As List(Of Support), ByVal stageIndex As Integer)
+    Public Sub AddStageForSupports(ByRef supports As List(Of SoilReinforcement.Support), ByVal stageIndex As Integer)
         If supports.Count <> 0 Then
             Dim previousIndex As Integer = stageIndex - BinaryResources.GetInt(0)
             Dim lastSupport As Integer = supports.Count - BinaryResources.GetInt(0)
@@ -132,7 +132,7 @@ Partial Module StageArrayUtils
     ''' <summary>
     ''' An empty surcharge list is left untouched.
     ''' </summary>
-    Public Sub AddStageForSurcharges(ByRef surcharges As List(Of Surcharge), ByVal stageIndex As Integer)
+    Public Sub AddStageForSurcharges(ByRef surcharges As List(Of SurchargeCalculations.Surcharge), ByVal stageIndex As Integer)
         If surcharges.Count <> 0 Then
             Dim lastSurcharge As Integer = surcharges.Count - BinaryResources.GetInt(0)
             Dim j As Integer
@@ -143,7 +143,7 @@ Partial Module StageArrayUtils
             Next j
         End If
     End Sub
-    Public Sub AddStageForLineLoads(ByRef lineLoads As List(Of LineLoad), ByVal stageIndex As Integer)
+    Public Sub AddStageForLineLoads(ByRef lineLoads As List(Of LineLoads.LineLoad), ByVal stageIndex As Integer)
         Dim load As LineLoad
         Dim previousIndex As Integer
         ' A Nothing list is skipped. An empty list runs the loop zero times.

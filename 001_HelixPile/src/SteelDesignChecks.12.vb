@@ -4,7 +4,7 @@ Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
         Public Const ClassOne As Integer = 1
 
-        Public Sub LRFD_13_BeamCheck(ByRef Sec As SteelBeamSection, ByRef Fy As SteelCode, ByRef Force As BeamLoad, ByRef Results As BeamCheckData, ByRef MaterialName As String, ByRef RecordText As List(Of String), ByRef lan As ProjectInfo2)
+        Public Sub LRFD_13_BeamCheck(ByRef Sec As SteelBeamSection, ByRef Fy As SteelCode, ByRef Force As BeamLoad, ByRef Results As BeamCheckData, ByRef MaterialName As String, ByRef RecordText As List(Of String), ByRef lan As ProjectInfoHelper.ProjectInfo2)
             Dim TextToAdd As String = ""
             Dim TextToAdd1 As String = ""
             Dim TextToAdd2 As String = ""

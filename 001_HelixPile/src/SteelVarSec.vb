@@ -515,7 +515,7 @@ Class SteelVarSec
             Return False
         End If
     End Function
-    Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+    Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
         ModifyUnits_SteelBeam(steelbeam, U, DoRound)
         ' Only the grout D is scaled here; the steel dimensions go through ModifyUnits_SteelBeam.
         ' The concrete section is then rebuilt from the new values.

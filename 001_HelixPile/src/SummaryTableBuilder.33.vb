@@ -48,7 +48,7 @@ Partial Module SummaryTableBuilder
     ''' <param name="Concrete">The settings that provide the scale factor</param>
     ''' <param name="Sreduction_pass">The factor applied to the excavation side to reduce the spacing in the passive side</param>
     ''' <param name="Sreduction_act">The factor applied to the water side to reduce the spacing in the active side</param>
-    Public Sub AutoDimSoldierPileWall(ByRef myWall As WallDesign.Wall, ByRef Concrete As ProjectInfo2, ByRef Sreduction_pass As Double, ByRef Sreduction_act As Double)
+    Public Sub AutoDimSoldierPileWall(ByRef myWall As WallDesign.Wall, ByRef Concrete As ProjectInfoHelper.ProjectInfo2, ByRef Sreduction_pass As Double, ByRef Sreduction_act As Double)
 
         Dim gw As Double = Concrete.Scale
 
@@ -84,7 +84,7 @@ Partial Module SummaryTableBuilder
     ''' </summary>
     ''' <param name="myWall">The wall under consideration</param>
     ''' <param name="Concrete">The settings that provide the scale factor</param>
-    Public Function SoldierPileSact(ByRef myWall As WallDesign.Wall, ByRef Concrete As ProjectInfo2) As Double
+    Public Function SoldierPileSact(ByRef myWall As WallDesign.Wall, ByRef Concrete As ProjectInfoHelper.ProjectInfo2) As Double
 
         Dim gw As Double = Concrete.Scale
 
@@ -103,7 +103,7 @@ Partial Module SummaryTableBuilder
     End Function
 
 
-    Public Sub CheckWallShearReinforcementRequired(ByRef walls As WallDesign.Wall(), ByRef Unitsystem As ProjectInfo2, ByRef show_warning_message As Boolean)
+    Public Sub CheckWallShearReinforcementRequired(ByRef walls As WallDesign.Wall(), ByRef Unitsystem As ProjectInfoHelper.ProjectInfo2, ByRef show_warning_message As Boolean)
         If walls Is Nothing Then Exit Sub
         For i = 1 To walls.GetUpperBound(0)
             CheckWallShearReinforcementRequired(walls(i), Unitsystem, show_warning_message)
@@ -111,7 +111,7 @@ Partial Module SummaryTableBuilder
     End Sub
 
 
-    Public Sub CheckWallShearReinforcementRequired(ByRef myWall As WallDesign.Wall, ByRef Unitsystem As ProjectInfo2, ByRef show_warning_message As Boolean)
+    Public Sub CheckWallShearReinforcementRequired(ByRef myWall As WallDesign.Wall, ByRef Unitsystem As ProjectInfoHelper.ProjectInfo2, ByRef show_warning_message As Boolean)
 
         If (myWall.WallType = WallTypes.Cantilever Or myWall.WallType = WallTypes.ConfinedRetainedWall Or myWall.WallType = WallTypes.AnchoredWall) AndAlso myWall.UseReinforcement And
             myWall.UsePlainConcrete = False Then
@@ -299,7 +299,7 @@ Partial Module SummaryTableBuilder
     ''' <param name="UnitConversion">The unit settings</param>
     ''' <param name="TBSA">The array of tiebacks to establish. It is resized to hold three default sets of tiebacks.</param>
     ''' <param name="Parameters">The deep excavation structure containing all the supporting DEEPEX data</param>
-    Public Sub SetDefaultTiebacks(ByRef UnitConversion As ProjectInfo2, ByRef TBSA() As Calculations.Tieback, ByRef Parameters As ProjectModel)
+    Public Sub SetDefaultTiebacks(ByRef UnitConversion As ProjectInfoHelper.ProjectInfo2, ByRef TBSA() As Calculations.Tieback, ByRef Parameters As ProjectModel)
 
         ReDim Preserve TBSA(2)
 
@@ -350,7 +350,7 @@ Partial Module SummaryTableBuilder
     ''' <param name="UnitConversion">The unit settings</param>
     ''' <param name="SBs">The array of slabs to establish. It is resized to hold three default slabs.</param>
     ''' <param name="Parameters">The deep excavation structure containing all the supporting DEEPEX data</param>
-    Public Sub SetDefaultSlabs(ByRef UnitConversion As ProjectInfo2, ByRef SBs() As SectionModule.ConcreteSection, ByRef Parameters As ProjectModel)
+    Public Sub SetDefaultSlabs(ByRef UnitConversion As ProjectInfoHelper.ProjectInfo2, ByRef SBs() As SectionModule.ConcreteSection, ByRef Parameters As ProjectModel)
 
         ReDim Preserve SBs(2)
 

@@ -5,10 +5,10 @@ Imports ZedGraph
 Partial Module SupportDrawingModule
     Partial Public Class BoringSectionRenderer
 
-        Public Shared Sub DrawBoringSectionTableFormat(ByRef oGraphics As Graphics, ByRef BoringSection As Boring, ByVal InputSoilProfilesLimits As GraphSettings, _
-                                           ByVal LeftX As Double, ByVal TopY As Double, StageNo As Integer, ByRef plListIn As DesignSection, _
+        Public Shared Sub DrawBoringSectionTableFormat(ByRef oGraphics As Graphics, ByRef BoringSection As BoringHelpers.Boring, ByVal InputSoilProfilesLimits As GraphSettings, _
+                                           ByVal LeftX As Double, ByVal TopY As Double, StageNo As Integer, ByRef plListIn As SummaryTableBuilder.DesignSection, _
                                            ByRef UseTransparent As Boolean, ByRef TransparencyColor As Integer, ByRef SectionTitleFont As Font, _
-                                           ByRef PropertyFont As Font, ByRef ShowRightSideLayerDepth As Boolean, ByRef BoringTableWidth As Integer, ByRef theLayers As List(Of SoilLayer2))
+                                           ByRef PropertyFont As Font, ByRef ShowRightSideLayerDepth As Boolean, ByRef BoringTableWidth As Integer, ByRef theLayers As List(Of EarthPressure.SoilLayer2))
 
             Dim ShowStiffness As Boolean
             Dim i As Integer

@@ -11,12 +11,12 @@ Module SupportGroupUtils
         ''' Ελάχιστη συντεταγμένη X της ομάδας των στοιχείων έδρασης
         ''' </summary>
         ''' <remarks></remarks>
-        Public Nmin As Node
+        Public Nmin As NodeTools.Node
         ''' <summary>
         ''' Μέγιστη συντεταγμένη X της ομάδας των στοιχείων έδρασης
         ''' </summary>
         ''' <remarks></remarks>
-        Public Nmax As Node
+        Public Nmax As NodeTools.Node
         Public Shared TagCounter As Integer = -1
 
         Public Sub New(Optional ByVal GetUniqueTAG As Boolean = False)
@@ -317,7 +317,7 @@ Module SupportGroupUtils
             Return myMax
         End Function
 #Region "Pile Table Summary Only for current Stage"
-        Public Shared Function CreateTableForSummaryAllStagesPiles(ByRef myList As List(Of SupportGroup), ByRef UnitStr As ProjectInfo2) As String(,)
+        Public Shared Function CreateTableForSummaryAllStagesPiles(ByRef myList As List(Of SupportGroup), ByRef UnitStr As ProjectInfoHelper.ProjectInfo2) As String(,)
             If myList Is Nothing Then Return Nothing
             If myList.Count = 0 Then Return Nothing
             Dim myCount As Integer = -1
@@ -350,7 +350,7 @@ Module SupportGroupUtils
 
             Return myStrings
         End Function
-        Public Sub PopulatePileSummaryTableRow(ByRef myStrings As String(,), ByRef column As Integer, ByRef UnitStr As ProjectInfo2)
+        Public Sub PopulatePileSummaryTableRow(ByRef myStrings As String(,), ByRef column As Integer, ByRef UnitStr As ProjectInfoHelper.ProjectInfo2)
             myStrings(0, column) = Me.Name
 
             Dim PileCount As Integer = Me.GetNumberOfPiles
@@ -374,7 +374,7 @@ Module SupportGroupUtils
             myStrings(10, column) = Math.Round(Me.GetMaxPileShear, UnitStr.Alignment)
             myStrings(11, column) = Math.Round(Me.GetMaxPileSTR, 2)
         End Sub
-        Public Sub PopulatePileSummaryTableRow(ByRef myStrings As String(,), ByRef column As Integer, ByRef UnitStr As ProjectInfo2, ByRef iStage As Integer)
+        Public Sub PopulatePileSummaryTableRow(ByRef myStrings As String(,), ByRef column As Integer, ByRef UnitStr As ProjectInfoHelper.ProjectInfo2, ByRef iStage As Integer)
             myStrings(0, column) = Me.Name
 
             Dim PileCount As Integer = Me.GetNumberOfPiles
@@ -401,7 +401,7 @@ Module SupportGroupUtils
 #End Region
 #Region "Pile Table Summary Individual Pile For Current Stage"
 
-        Public Shared Function CreateTableForSummaryAllPilesForStage(ByRef myList As List(Of SupportGroup), ByRef UnitStr As ProjectInfo2, ByRef iStage As Integer) As String(,)
+        Public Shared Function CreateTableForSummaryAllPilesForStage(ByRef myList As List(Of SupportGroup), ByRef UnitStr As ProjectInfoHelper.ProjectInfo2, ByRef iStage As Integer) As String(,)
             If myList Is Nothing Then Return Nothing
             If myList.Count = 0 Then Return Nothing
 
@@ -662,7 +662,7 @@ Module SupportGroupUtils
 #End Region
 #Region "Pile Table Summary for ALL Stages"
 
-        Public Shared Function CreateTableForSummaryAllPilesAllStages(ByRef myList As List(Of SupportGroup), ByRef UnitStr As ProjectInfo2) As String(,)
+        Public Shared Function CreateTableForSummaryAllPilesAllStages(ByRef myList As List(Of SupportGroup), ByRef UnitStr As ProjectInfoHelper.ProjectInfo2) As String(,)
             If myList Is Nothing Then Return Nothing
             If myList.Count = 0 Then Return Nothing
 
@@ -709,7 +709,7 @@ Module SupportGroupUtils
 
             Return myStrings
         End Function
-        Public Shared Function CreateTableForSummaryAllSPilesForStage(ByRef myList As List(Of SupportGroup), ByRef UnitStr As ProjectInfo2, ByRef iStage As Integer) As String(,)
+        Public Shared Function CreateTableForSummaryAllSPilesForStage(ByRef myList As List(Of SupportGroup), ByRef UnitStr As ProjectInfoHelper.ProjectInfo2, ByRef iStage As Integer) As String(,)
             If myList Is Nothing Then Return Nothing
             If myList.Count = 0 Then Return Nothing
 
@@ -757,7 +757,7 @@ Module SupportGroupUtils
             Return myStrings
         End Function
 
-        Public Sub PopulatePileIndividualSummaryTableRowStage(ByRef myStrings As String(,), ByRef column As Integer, ByRef indx As Integer, ByRef Stage As Integer, ByRef UnitStr As ProjectInfo2, ByRef SE As SupportElement)
+        Public Sub PopulatePileIndividualSummaryTableRowStage(ByRef myStrings As String(,), ByRef column As Integer, ByRef indx As Integer, ByRef Stage As Integer, ByRef UnitStr As ProjectInfoHelper.ProjectInfo2, ByRef SE As SupportElement)
             myStrings(0, column) = Me.Name
             Dim PileCount As Integer = Me.GetNumberOfPiles
             myStrings(1, column) = indx & " - " & SE.Name
@@ -786,7 +786,7 @@ Module SupportGroupUtils
 
         End Sub
 
-        Public Sub PopulatePileIndividualSummaryTableRowAllStages(ByRef myStrings As String(,), ByRef column As Integer, ByRef indx As Integer, ByRef UnitStr As ProjectInfo2, ByRef SE As SupportElement)
+        Public Sub PopulatePileIndividualSummaryTableRowAllStages(ByRef myStrings As String(,), ByRef column As Integer, ByRef indx As Integer, ByRef UnitStr As ProjectInfoHelper.ProjectInfo2, ByRef SE As SupportElement)
             myStrings(0, column) = Me.Name
             Dim PileCount As Integer = Me.GetNumberOfPiles
             myStrings(1, column) = indx & " - " & SE.Name

@@ -280,7 +280,7 @@ Friend Class TimberCirSec
             Return Me.SectionConcreteSection
         End If
     End Function
-    Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+    Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
         ' Units are converted on the concrete section and then copied back into D and TimberId.
         ' SectionConcreteSection must therefore be current before this call.
         Me.SectionConcreteSection.ModifyUnits(U, DoRound)

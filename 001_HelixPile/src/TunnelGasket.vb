@@ -139,7 +139,7 @@ Module GasketModule
             Next
         End Sub
 
-        Public Sub SetDefault(ByRef U As ProjectInfo2)
+        Public Sub SetDefault(ByRef U As ProjectInfoHelper.ProjectInfo2)
             Name = "Default"
             Manufacturer = "Dorka International"
             WidthMM = BinaryResources.GetDouble(450)
@@ -265,7 +265,7 @@ Module GasketModule
             Return -1
         End Function
 
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByVal DoRound As Boolean, ByRef MyU As Integer, ByRef MyU1 As Integer)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByVal DoRound As Boolean, ByRef MyU As Integer, ByRef MyU1 As Integer)
             Dim Crad = U.PoissonRatio / U.L
             Dim Cwdth = U.Dx
             If MyU = 1 Then
@@ -291,7 +291,7 @@ Module GasketModule
 
     Public Class GasketDiagram
         Public Position As Double
-        Public Points As List(Of DataPoint)
+        Public Points As List(Of GraphDrawing2.DataPoint)
         Public Sub New()
             Points = New List(Of DataPoint)
         End Sub

@@ -521,7 +521,7 @@ Module MOD_AreaLoad
 
         End Function
 
-        Public Sub ModifyUnits(ByRef u As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef u As ModMain.UnitConversion, ByRef DoRound As Boolean)
             Dim L As StageAreaLoadParameters
             For Each L In Me.Load
                 L.ModifyUnits(u, DoRound)
@@ -586,7 +586,7 @@ Module MOD_AreaLoad
         ''' Only the stage pressures are converted. Rounding uses the digit count given by the
         ''' conversion.
         ''' </summary>
-        Public Sub ModifyUnits(ByRef u As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef u As ModMain.UnitConversion, ByRef DoRound As Boolean)
             q *= u.S
             If DoRound = True Then q = Math.Round(q, u.rS)
         End Sub

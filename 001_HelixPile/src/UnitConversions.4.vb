@@ -6,7 +6,7 @@ Partial Module UnitConversions
 #Region "UNITS_MODIFICATION"
 
     Public Sub ModifyUnitsNew(iu0 As Integer, iu As Integer, ByRef utot As UnitConversion(), ModifyValues As Boolean,
-                              ByRef foundation As DesignSection(), Optional ByVal InformUser As Boolean = True)
+                              ByRef foundation As SummaryTableBuilder.DesignSection(), Optional ByVal InformUser As Boolean = True)
 
         'Module CHANGE UNITS
         'iunits: 0 is British and 1 is SI
@@ -453,7 +453,7 @@ Partial Module UnitConversions
 
     End Sub
 
-    Public Sub ModifyUnits_LineLoads(ByRef wl As LineLoads.LineLoad, myunit As UnitConversion, ModifyValues As Boolean, ByRef foundation As DesignSection)
+    Public Sub ModifyUnits_LineLoads(ByRef wl As LineLoads.LineLoad, myunit As UnitConversion, ModifyValues As Boolean, ByRef foundation As SummaryTableBuilder.DesignSection)
         Dim nstg As Integer
         Dim j As Integer
         nstg = foundation.GetNumberOfStages

@@ -6,7 +6,7 @@ Partial Module UnitConversions
 #Region "Drawings"
 
     'determines drawing scale for QuickSketch display
-    Public Function DetermineLoadDrawingScaleForQuickSketch(ByRef Stage As Integer, ByRef Deep As DesignSection, ByRef CanvasDim As Double, ByRef x5 As Boolean, ByRef y5 As Boolean) As Double
+    Public Function DetermineLoadDrawingScaleForQuickSketch(ByRef Stage As Integer, ByRef Deep As SummaryTableBuilder.DesignSection, ByRef CanvasDim As Double, ByRef x5 As Boolean, ByRef y5 As Boolean) As Double
         Dim u As Double = 0
         Dim v As Double = 0
         Dim minDimx As Double = 0
@@ -69,7 +69,7 @@ Partial Module UnitConversions
     End Function
 
 
-    Public Function ResultAxesDisplayed(ByRef Deep As DesignSection, ByRef Stage As Integer, ByRef PlottedResults() As Boolean) As Boolean
+    Public Function ResultAxesDisplayed(ByRef Deep As SummaryTableBuilder.DesignSection, ByRef Stage As Integer, ByRef PlottedResults() As Boolean) As Boolean
         Dim result As Boolean = False
         ' Or evaluates both sides, so Deep.Stages(Stage) must exist even when the section is
         ' uncalculated.
@@ -102,7 +102,7 @@ Partial Module UnitConversions
         Return result
     End Function
 
-    Public Function DeterminePlateLoadDrawingScale(ByRef Stage As Integer, ByRef Deep As DesignSection, ByRef Plate As GraphSettings) As Double
+    Public Function DeterminePlateLoadDrawingScale(ByRef Stage As Integer, ByRef Deep As SummaryTableBuilder.DesignSection, ByRef Plate As GraphSettings) As Double
         ' The scale starts at 60 and can only decrease.
         DeterminePlateLoadDrawingScale = 60
         Dim temp As Double = 40
@@ -143,7 +143,7 @@ Partial Module UnitConversions
     End Function
 
 
-    Public Sub Recheck_StagesDeepFND(ByRef stageList As List(Of StageSettings), ByRef mf As ProjectInfo2, ByRef mDeep As DesignSection, ByRef mSoil As ProjectModel)
+    Public Sub Recheck_StagesDeepFND(ByRef stageList As List(Of StageSettings), ByRef mf As ProjectInfoHelper.ProjectInfo2, ByRef mDeep As SummaryTableBuilder.DesignSection, ByRef mSoil As ProjectModel)
         Dim j As Integer = 0
 
         Dim oStages As List(Of StageSettings) = mDeep.Stages()
@@ -201,7 +201,7 @@ Partial Module UnitConversions
     End Sub
 
 
-    Public Sub Recheck_StageCoord(ByRef oStages As List(Of StageSettings), ByVal projectInfo As ProjectInfo2, ByRef mDeep As DesignSection)
+    Public Sub Recheck_StageCoord(ByRef oStages As List(Of StageSettings), ByVal projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef mDeep As SummaryTableBuilder.DesignSection)
         Dim r As Integer = oStages.Count - 1
         Dim i As Integer
         Dim j As Integer = 0
@@ -243,7 +243,7 @@ OnceMore:
     End Sub
 
 
-    Public Sub Recheck_LineLoadXY(ByRef LineLoads As List(Of LineLoad), ByRef projectInfo As ProjectInfo2, ByRef Stage As StageSettings, ByRef mDeep As DesignSection)
+    Public Sub Recheck_LineLoadXY(ByRef LineLoads As List(Of LineLoads.LineLoad), ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef Stage As StageSettings, ByRef mDeep As SummaryTableBuilder.DesignSection)
         Dim i As Integer
         Dim drX As Double, endX As Double
         drX = Stage.LeftSurface(0).X
@@ -264,7 +264,7 @@ OnceMore:
     End Sub
 
 
-    Sub OpenDefaultCompany(ByRef Deeps() As DesignSection, ByRef openas As Boolean)
+    Sub OpenDefaultCompany(ByRef Deeps() As SummaryTableBuilder.DesignSection, ByRef openas As Boolean)
         Call SettingsManager.ReadSettingsFromFile(openas)
     End Sub
 #End Region

@@ -161,7 +161,7 @@ Public Class WaterData
 		End Try
 	End Sub
 
-	Private Sub UpdateMyUnits(ByVal units As ProjectInfo2)
+	Private Sub UpdateMyUnits(ByVal units As ProjectInfoHelper.ProjectInfo2)
 		UnitLabel.Text = units.Coating
 		HydrostaticUnitLabel.Text = units.Panel
 		GroundwaterUnitLabel.Text = units.Panel
@@ -170,7 +170,7 @@ Public Class WaterData
 		WallLabel.Text = units.Panel
 	End Sub
 
-	Private Sub UpdateMyWaterForm(ByVal nStage As Integer, ByVal isWorking As Boolean, ByVal nWork As Integer, ByRef section As DesignSection)
+	Private Sub UpdateMyWaterForm(ByVal nStage As Integer, ByVal isWorking As Boolean, ByVal nWork As Integer, ByRef section As SummaryTableBuilder.DesignSection)
 		NoneModeRadio.Checked = True
 		Select Case section.Stages(nStage).WaterOptions.Mode
 			Case 1
@@ -203,7 +203,7 @@ Public Class WaterData
 		NoteLabel.Text = CStr(nStage) & "" & section.Stages(nStage).Name
 	End Sub
 
-	Private Sub GetWater(ByRef frm As WaterData, ByVal nStage As Integer, ByVal nWork As Integer, ByRef section As DesignSection)
+	Private Sub GetWater(ByRef frm As WaterData, ByVal nStage As Integer, ByVal nWork As Integer, ByRef section As SummaryTableBuilder.DesignSection)
 		Dim i, keepZ As Integer
 		Dim firstStage As Integer = CInt(MinStageTextBox.Text)
 		Dim lastStage As Integer = CInt(MaxStageTextBox.Text)

@@ -1,7 +1,7 @@
 Partial Friend Module WaveAnalysisModule
     Partial Public Class WaveAnalysisSettings
 
-        Sub GenerateWavePressureBaseValues(ByRef Stage As Integer, ByRef PP As DesignSection, ByRef ZWL As PileModel, ByRef Z_toe As Double, ByRef Hs As Double, ByRef rpt As FractionBuilder,
+        Sub GenerateWavePressureBaseValues(ByRef Stage As Integer, ByRef PP As SummaryTableBuilder.DesignSection, ByRef ZWL As CodeTables.PileModel, ByRef Z_toe As Double, ByRef Hs As Double, ByRef rpt As FractionBuilder,
                                            ByRef L As Integer, ByRef h As Double,
                                            ByRef ZT As Double, ByRef Zc As Double, ByRef ZH As Double, ByRef n_ As Double, ByRef P1top As Double, ByRef p3 As Double, CalcType As Integer,
                                                      ByRef P1BOTL As Double, ByRef p3L As Double, ByRef P1topL As Double)

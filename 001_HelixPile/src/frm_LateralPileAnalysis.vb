@@ -108,7 +108,7 @@ Public Class FRM_LateralPileAnalysis
         End If
     End Sub
 
-    Private Sub GetDS_PY(ByRef ds As DesignSection, ByRef iST As Integer)
+    Private Sub GetDS_PY(ByRef ds As SummaryTableBuilder.DesignSection, ByRef iST As Integer)
         Dim s1 As Integer = iST
         Dim S2 As Integer = iST
         If ApplyToAllStagesCheck2.Checked Then

@@ -423,7 +423,7 @@ Partial Module ModMain
     ''' ends are included, so a point on a shared edge collects from both. Each adds
     ''' Find_VALinBetweenX of qZ1 at X1 and qZ2 at X2, taken at X.
     ''' </summary>
-    Public Function QfieldSuchargesAtX(ByRef MyN As Integer, ByRef X As Double, ByRef S As List(Of Surcharge)) As Double
+    Public Function QfieldSuchargesAtX(ByRef MyN As Integer, ByRef X As Double, ByRef S As List(Of MOD_Surcharges.Surcharge)) As Double
 
         Dim I As Integer
         Dim addP As Double

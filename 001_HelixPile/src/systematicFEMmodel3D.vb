@@ -12,7 +12,7 @@ Imports OpenTK
 Imports OpenTK.Graphics.OpenGL
 
 Public Class systematicFEMmodel3D
-    Friend DS As DesignSection
+    Friend DS As MOD_DesignSection.DesignSection
     Public boxXi As Double
     Public boxYi As Double
     Public boxZi As Double
@@ -174,7 +174,7 @@ Public Class systematicFEMmodel3D
         Next
 
     End Sub
-    Friend Sub PassAreaLoadsToPileCapGroup(ByRef F As Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As General_SoilCode, ByRef DS As DesignSection, ByRef POZ_DIRZ As Double)
+    Friend Sub PassAreaLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection, ByRef POZ_DIRZ As Double)
         For j = 0 To F.MyAreaLoads.Count - 1
 
             ' A load with fewer stage entries than there are stages reuses its last entry: with 3
@@ -212,7 +212,7 @@ Public Class systematicFEMmodel3D
         End If
 
     End Sub
-    Friend Sub PassLineLoadsToPileCapGroup(ByRef F As Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As General_SoilCode, ByVal POS_DIRX As Integer, ByVal POS_DIRY As Integer, ByRef POS_DIRZ As Integer)
+    Friend Sub PassLineLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As General_SoilCode, ByVal POS_DIRX As Integer, ByVal POS_DIRY As Integer, ByRef POS_DIRZ As Integer)
 
         For ii = 0 To F.MyLinearLoads.Count - 1
             ' The stage index is clamped to the last defined load, as for area loads.
@@ -339,7 +339,7 @@ Public Class systematicFEMmodel3D
                 Next
         End Select
     End Sub
-    Friend Sub PassSideWallLoadsToPileCapGroup(ByRef F As Footing, ByRef iST1 As Integer, ByRef DS As DesignSection, ByRef P As FEpilegroup3D, ByRef OptAddUpliftWave As Boolean)
+    Friend Sub PassSideWallLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P As FEpilegroup3D, ByRef OptAddUpliftWave As Boolean)
 
         Dim LL As List(Of MOD_LineLoading.LinearLoad) = MOD_DeepCalculator.DeepCalculatorSimple.GeneratePerimeterWallLineLoadsFootings(F, DS, True, OptAddUpliftWave)
 
@@ -363,7 +363,7 @@ Public Class systematicFEMmodel3D
         Next
 
     End Sub
-    Friend Sub addWaveFlowLoadsToPile(ByRef p As FootingPile, ByRef STG As Integer)
+    Friend Sub addWaveFlowLoadsToPile(ByRef p As MOD_Footings.FootingPile, ByRef STG As Integer)
 
         If p.MyPile.MyRes IsNot Nothing Then
             ' The loop stops one before the last point, so i + 1 is always a valid index.

@@ -12,7 +12,7 @@ Partial Module MOD_DeepCalculator
         ''' For stage MyN, computes wave pressures at every wall result whose ray meets no other
         ''' part of the footing path. A failure at one point does not stop the others.
         ''' </summary>
-        Public Shared Sub WaveCalculationsFootingSideWalls(ByRef MyN As Integer, ByRef F As Footing, ByRef DS As DesignSection, ByRef P3 As Project3D_Deep,
+        Public Shared Sub WaveCalculationsFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep,
                                                            ByRef tempUserCode As General_SoilCode, ByRef UseStandardFactor As Boolean, ByRef StandardFactor As Double)
 
             If F.SideWalls.Count = 0 Then Return
@@ -128,7 +128,7 @@ Partial Module MOD_DeepCalculator
         ''' Same exposure test as the wave case, but it feeds ASCE 7 flood pressures, using a shape
         ''' code and a width derived from the footing.
         ''' </summary>
-        Public Shared Sub FlowCalculationsFooringSideWalls(ByRef MyN As Integer, ByRef F As Footing, ByRef DS As DesignSection, ByRef tempUserCode As General_SoilCode,
+        Public Shared Sub FlowCalculationsFooringSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As General_SoilCode,
                                                            ByRef UseStandardFactor As Boolean, ByRef StandardFactor As Double)
 
             If F.SideWalls.Count = 0 Then Return
@@ -242,7 +242,7 @@ Partial Module MOD_DeepCalculator
 #Region "SURCHARGE LOADS"
 
 
-        Public Shared Function GeneratePerimeterWallLineLoadsFootings(ByRef F As Footing, ByRef DS As DesignSection, ByVal OptAddOnlyIfWaveFloodLoads As Boolean, ByVal OptAddWaveUpliftLoads As Boolean) As List(Of LinearLoad)
+        Public Shared Function GeneratePerimeterWallLineLoadsFootings(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByVal OptAddOnlyIfWaveFloodLoads As Boolean, ByVal OptAddWaveUpliftLoads As Boolean) As List(Of LinearLoad)
             Dim CL As New List(Of LinearLoad)
             Dim nST As Integer = DS.GetNumberOfStages()
 
@@ -281,7 +281,7 @@ Partial Module MOD_DeepCalculator
             Return CL
 
         End Function
-        Public Shared Function GeneratePerimeterWallLineLoads(ByRef p As PerimeterWall, ByRef nST As Integer, ByRef F As Footing, ByRef iPER As Integer) As List(Of LinearLoad)
+        Public Shared Function GeneratePerimeterWallLineLoads(ByRef p As PerimeterWall, ByRef nST As Integer, ByRef F As MOD_Footings.Footing, ByRef iPER As Integer) As List(Of LinearLoad)
 
             ' No results returns Nothing, while a single result returns an empty list, since each
             ' load spans result i to i + 1.
@@ -456,7 +456,7 @@ Partial Module MOD_DeepCalculator
             Return CL
         End Function
 
-        Public Shared Function GenerateWaveUpliftWallLineLoadsFooting(ByRef F As Footing, ByRef DS As DesignSection) As List(Of LinearLoad)
+        Public Shared Function GenerateWaveUpliftWallLineLoadsFooting(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection) As List(Of LinearLoad)
             Dim upliftLoads As List(Of LinearLoad) = New List(Of LinearLoad)
             Dim WWaveStability As Integer = 0
             Dim nST As Integer = DS.GetNumberOfStages
@@ -557,7 +557,7 @@ Partial Module MOD_DeepCalculator
         ''' Returns the wall result nearest in plan to n, or Nothing when there are no walls or
         ''' results. With `&lt;=`, a later result wins a tie.
         ''' </summary>
-        Public Shared Function ReturnClosestWallResultToNode3D(ByRef n As Node3D, ByRef F As Footing) As WallResults
+        Public Shared Function ReturnClosestWallResultToNode3D(ByRef n As Node3D, ByRef F As MOD_Footings.Footing) As WallResults
             If F.SideWalls Is Nothing Then Return Nothing
             If F.SideWalls.Count = 0 Then Return Nothing
 
@@ -641,7 +641,7 @@ Partial Module MOD_DeepCalculator
         ''' SideIndex and WresIndex count every wall and result, including those that yield no
         ''' spring, so they stay positional.
         ''' </summary>
-        Public Shared Function GenerateSoilSlabSpringForFootingSideWalls(ByRef MyN As Integer, ByRef F As Footing, ByRef SL As List(Of Soil), ByVal nST As Integer) As List(Of slabSpring)
+        Public Shared Function GenerateSoilSlabSpringForFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef SL As List(Of Soil), ByVal nST As Integer) As List(Of slabSpring)
             Dim listSprings As New List(Of slabSpring)
             Dim x As Integer = -1
             Dim jW As Integer
