@@ -2,11 +2,6 @@ Partial Module BeamDesignHelpers
 
     Partial Public Class WalerSupport
 
-        Public Const ModeNone As Integer = 0
-        Public Const ModeBoth As Integer = 2
-        Public Const LoadNone As Integer = 0
-        Public Const LoadFull As Integer = 1
-        Public Const NoEccentricityType As Integer = 0
 
         Public Function ReturnEquivalentLateralSpringStiffness(ByRef dc As ProjectInfoHelper.ProjectInfo2, ByRef dmws As List(Of WaleSectionModule.WaleSection), ByRef Hyd_Sections As List(Of BeamJackModule.JackBeam), ByRef outstr As String, ByRef MatProp As CountryLookup.ProjectModel) As Double
             If UseHydraulicWalers = True Then

@@ -1,9 +1,5 @@
 Partial Module BeamDesignHelpers
     Partial Public Class WalerSupport
-        Public Const ModeNone As Integer = 0
-        Public Const LoadNone As Integer = 0
-        Public Const NoEccentricityType As Integer = 0
-        Public Const FixedBendingType As Integer = 1
 
         Sub WaleSupportsFromString(ByRef WALES As List(Of WalerSupport), ByRef AllText As String, ByRef CharIndex As Integer, ByRef SigFigs As Double, ByRef SepChar As String)
             Dim i, icnt As Integer

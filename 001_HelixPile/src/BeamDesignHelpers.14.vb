@@ -3,11 +3,8 @@ Partial Module BeamDesignHelpers
 
     Partial Public Class WalerSupport
 
-        Public Const ModeNone As Integer = 0
 
-        Public Const LoadNone As Integer = 0
 
-        Public Const NoEccentricityType As Integer = 0
 
 
 

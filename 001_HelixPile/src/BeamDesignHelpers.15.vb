@@ -6,9 +6,6 @@ Imports DevExpress.Utils
 Partial Module BeamDesignHelpers
 
     Partial Public Class WalerSupport
-        Public Const ModeNone As Integer = 0
-        Public Const LoadNone As Integer = 0
-        Public Const NoEccentricityType As Integer = 0
         Public Sub OptimizeSupport(ByRef SOE As SoilReinforcement.Support, ByRef n As Integer, ByRef BF_c As WaleSectionModule.WaleSection, ByRef MatCode As SummaryTableBuilder.DesignSection,
                           ByRef ShowMsgMode As Boolean, ByRef ConcCodeIndex As Integer,
                           ByRef STR_deflect_opt As SteelCodes.SteelCode, ByRef SteelItems As CountryLookup.ProjectModel)

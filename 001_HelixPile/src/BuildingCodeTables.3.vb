@@ -6,7 +6,6 @@ Partial Module BuildingCodeTables
 
     Partial Public Class CodeSet
 
-        Public Const KindNone As Integer = 0
 
         Private Sub Set_IBC_2015_CastInPlace()
 

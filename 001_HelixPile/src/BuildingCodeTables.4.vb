@@ -1,6 +1,5 @@
 Partial Module BuildingCodeTables
     Partial Public Class CodeSet
-        Public Const KindNone As Integer = 0
 
         'Structural Steel
         Private Sub Set_IBC_2015_StructuralSteel()

@@ -6,7 +6,6 @@ Partial Module BuildingCodeTables
 
         Public Edition%
 
-        Public Const KindNone% = 0, ValueOne% = 1, ValueTwo% = 2, ValueFive% = 5
 
         Sub Set_Caltrans_Timber()
             Dim p As New CodeRule()

@@ -1,7 +1,6 @@
 Partial Friend Module BuildingCodeTables
     Partial Public Class CodeSet
 
-        Public Const KindNone As Integer = 0
 
         Private Sub Set_IBC_2021_StructuralSteel()
             '=================================================================================

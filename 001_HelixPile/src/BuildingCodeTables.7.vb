@@ -1,7 +1,6 @@
 Partial Module BuildingCodeTables
     Partial Public Class CodeSet
 
-        Public Const KindNone As Integer = 0
 
         Private Sub Set_NYC_2022_CastInPlace()
             Dim sitem As CodeRule

@@ -4,7 +4,6 @@ Partial Module BuildingCodeTables
 
 
 
-        Public Const KindNone As Integer = 0
 
         Public Const Mixed As Integer = 3
         Public Const Custom As Integer = 4

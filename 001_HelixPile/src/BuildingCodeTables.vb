@@ -59,8 +59,6 @@ Partial Module BuildingCodeTables
         Public Entries As New List(Of CodeRule)
         Public Categories As New List(Of Category)
 
-        Public Const KindNone = 0
-        Public Const Custom = 4
 
         Public Sub SetStandard(ByRef dsgnCds As List(Of CodeSet))
             dsgnCds.Clear()

@@ -7,7 +7,7 @@ Partial Module BuildingDamageAnalysis
 #Region "ProjectSubClass_Collector"
     Partial Public Class Building
 
-        Public Const BuildingTypeFirst As Integer = 0, BuildingTypeSecond As Integer = 1, BuildingTypeThird As Integer = 2, BuildingTypeFourth As Integer = 3
+        Public Const BuildingTypeSecond As Integer = 1, BuildingTypeThird As Integer = 2, BuildingTypeFourth As Integer = 3
 
         Public Sub DrawExtrudedWallPlan(ByRef g As Graphics, ByRef PC As GraphDrawing2.GraphSettings, ByRef cx As Integer, ByRef cy As Integer, ByRef PROJECTVIEW As CountryLookup.ProjectModel)
             Dim x1, y1, x2, y2 As Integer

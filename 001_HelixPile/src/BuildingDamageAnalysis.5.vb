@@ -3,7 +3,6 @@ Option Explicit On
 Partial Module BuildingDamageAnalysis
     Partial Public Class Building
 
-        Public Const BuildingTypeFirst As Integer = 0
 
         Public Shared Function DetectListAtPoint(ByRef ix As Integer, ByRef iy As Integer, ByRef BuildingList As List(Of Building), ByRef PixelMode As Boolean) As List(Of Integer)
             Dim mylist As New List(Of Integer)

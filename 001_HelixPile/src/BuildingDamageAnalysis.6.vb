@@ -2,7 +2,6 @@ Imports System.Math
 
 Partial Module BuildingDamageAnalysis
     Partial Public Class Building
-        Public Const BuildingTypeFirst As Integer = 0
 
         Public Function CalculateSurchargeOnPointVerticalP3(ByRef i As Integer, ByRef LC As SoilCodeDefaults.SoilCodeSet, ByRef cIndex As Integer, ByRef method As String, ByRef SkipExternalWall As Boolean, ByRef AdditinalSurchSF As Double, ByRef FEMSurchargesPlace As List(Of EarthPressure.SoilLayer2), ByRef FEMAnalysis As FileUtilities.LogFile, ByRef Loading As CountryLookup.ProjectModel, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef DirectionToProject As Double, ByRef TopSlabZ As Double) As Double
             Dim AreaLoads As Boolean = True

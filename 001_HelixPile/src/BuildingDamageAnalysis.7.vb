@@ -1,7 +1,6 @@
 Partial Module BuildingDamageAnalysis
     Partial Public Class Building
 
-        Public Const BuildingTypeFirst As Integer = 0
 
         Public Function ReturnTotalEstimatedBuildingFloorArea() As Double
             Dim BuildingBaseArea As Double = ReturnBaseArea()

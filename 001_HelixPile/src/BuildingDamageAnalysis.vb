@@ -38,10 +38,6 @@ Partial Friend Module BuildingDamageAnalysis
         Public qSLAB As Double
         Public BuildingType As Integer
         '-------------------------------------------Fragility Functions------Dec2020
-        Public Const BuildingTypeFirst As Integer = 0
-        Public Const BuildingTypeSecond As Integer = 1
-        Public Const BuildingTypeThird As Integer = 2
-        Public Const BuildingTypeFourth As Integer = 3
         Public DamageAnalysisMode As Integer   'If 1 -----> Wioth critical storey, else use average storey response
         Public DSindex As Integer      'Selected damage state
         Public eCrit As Double          'Critical Engineering Demand Parameter selected

@@ -8,7 +8,6 @@ Partial Module BuildingModel
         'Default Footing Parameters
         'Components of the Building
         'Others
-        Public Const ModeNone As Integer = 0
 
         Public Sub CreateDefaultBasicBuilding(ByRef originX As Double, ByRef originY As Double, ByRef gradeLevel As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2)
             X0 = originX

@@ -1,6 +1,5 @@
 Partial Module BuildingModel
     Partial Public Class Building
-        Public Const ModeNone As Integer = 0
 
         Public Sub String_ToBuilding(ByRef data As String, ByRef pos As Integer, ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef version As Double, ByRef separator As String)
 

@@ -1,6 +1,5 @@
 Partial Module BuildingModel
     Partial Public Class Building
-        Public Const ModeNone As Integer = 0
 
 
 

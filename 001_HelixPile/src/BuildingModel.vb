@@ -34,7 +34,6 @@ Partial Module BuildingModel
         Public ExteriorWallTop_Continuous As Boolean
         Public ExteriorWallLeft_Continuous As Boolean
         Public ExteriorWallRight_Continuous As Boolean
-        Public Const ModeNone As Integer = 0, IndexSecond As Integer = 1, IndexMiddle As Integer = 2, Dimension As Integer = 3
 
         Public DamageAnalysisMode As Integer
         Public DSindex As Integer

@@ -1,8 +1,5 @@
 Partial Module CodeTables
     Partial Public Class HelixPlate 'helix plate
-        Public Const ShapeCircular As Integer = 1
-        Public Const ShapeSquare As Integer = 2
-        Public Const ShapeComposite As Integer = 3
         Sub ReadFromXML(ByRef xL As Xml.XmlNode)
             For Each xP As Xml.XmlNode In xL.ChildNodes
                 Select Case xP.LocalName

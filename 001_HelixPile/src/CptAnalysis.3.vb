@@ -9,12 +9,6 @@ Partial Module CptAnalysis
 
         'Actual sample data stored
 
-        Public Const ModeOne As Integer = 1
-        Public Const FieldCodeZero As Integer = 0
-        Public Const FieldCodeOneAlt As Integer = 1
-        Public Const FieldCodeTwo As Integer = 2
-        Public Const FieldCodeThree As Integer = 3
-        Public Const FieldCodeFour As Integer = 4
 
         Public MaxConeResistance As Double
         Public Maxfs As Double

@@ -8,7 +8,6 @@ Partial Friend Module CptAnalysis
         Public alpha As Double
         Public CoordinateX As Double
         Public ExplorationTypeCPT As Integer
-        Public Const ModeOne As Integer = 1
 
         Public Function FindAveragePHI(ByRef StartDepth As Double, ByRef EndDepth As Double, ByRef m_PHI As Double, ByRef Corrected_ForFoundationBelowPhreaticSurface As Boolean, ByRef ProbabDist_Results As SoilCodeDefaults.SoilCodeSet, ByRef SType As Integer) As Boolean
             Dim StartIND As Integer = FindIndexAtDepth(StartDepth)

@@ -1,8 +1,6 @@
 Partial Module CptAnalysis
 
     Partial Public Class CptSounding
-        Public Const ModeOne As Integer = 1
-        Public Const FieldCodeSix As Integer = 6
 
 
         Public CoordinateY As Double

@@ -1,18 +1,10 @@
 Friend Module EarthPressure
 
-    Public Const DefaultCodeFour As Integer = 4
-    Public Const DefaultFive As Integer = 5
     Public Const ZeroIndex As Integer = 0
     Public Const TwoIndex As Integer = 2
     Public Const DefaultCodeTwo As Integer = 2
     Public Const Eleven As Integer = 11
     Public Const BaseAngle As Integer = 12
-    Public Const Fifteen As Integer = 15
-    Public Const Sixteen As Integer = 16
-    Public Const Seventeen As Integer = 17
-    Public Const Eighteen As Integer = 18
-    Public Const DefaultUnitWeight As Integer = 19
-    Public Const ElementCount20 As Integer = 20
     Public Const ActiveEarthPressureRowIndex As Integer = 21
     Public Const ElementCount22 As Integer = 22
     Public Const ActiveCoefficientRowIndex As Integer = 23

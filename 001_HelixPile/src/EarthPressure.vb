@@ -5,12 +5,7 @@ Partial Module EarthPressure
     Public Const SlotSecond As Integer = 1
     Public Const SlotThird As Integer = 2
     Public Const SlotFourth As Integer = 3
-    Public Const ChoiceOne As Integer = 1
-    Public Const KindZero As Integer = 0
     Public Const KindOne As Integer = 1
-    Public Const KindThree As Integer = 3
-    Public Const KindFour As Integer = 4
-    Public Const KindFive As Integer = 5
     Public Const KindSix As Integer = 6
     Public Const LevelZero As Integer = 0
     Public Const LevelOne As Integer = 1
@@ -24,7 +19,6 @@ Partial Module EarthPressure
     Public Const LevelNine As Integer = 9
     Public Const AngleScale As Integer = 10
     Public Const StepThirteen As Integer = 13
-    Public Const StepFourteen As Integer = 14
     Public Const ElementCount24 As Integer = 24
     Public Const ElementCount25 As Integer = 25
     Public Const ElementCount26 As Integer = 26

@@ -5,7 +5,6 @@ Partial Module FootingModule
 
     Partial Public Class Footing
 
-        Public Const ShapeRectangular As Integer = 0
         Public Const ModeZero As Integer = 0
         Public Const ModeOne As Integer = 1
         Public Const DesignCase2 As Integer = 2

@@ -2,7 +2,6 @@ Partial Module FootingModule
 #Region "1.FOOT2022"
 
     Partial Public Class Footing
-        Public Const ShapeRectangular As Integer = 0
 #Region "1.承载力计算"
 #Region "1.1.地基承载力特征值计算"
         ''' <summary>

@@ -7,8 +7,6 @@ Imports SharedClasses.SectionPropertiesLib
 Partial Module FootingModule
 
     Partial Public Class Footing
-        Public Const ShapeRectangular As Integer = 0
-        Public Const ModeZero As Integer = 0
         Public Const RenderAll As Integer = 0
         Public Const DecimalPlaces As Integer = 1
 

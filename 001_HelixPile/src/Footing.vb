@@ -8,7 +8,6 @@ Partial Module FootingModule
 
         Public BaseElevation As Double
         Public CenterY As Double
-        Public Const ShapeRectangular As Integer = 0
         Public Const ShapeCircular As Integer = 1
 #End Region
 
@@ -24,7 +23,6 @@ Partial Module FootingModule
 
         Public Radius As Double
         Public Eccentricity As Double, Eccentricity2 As Double, Depth2 As Double
-        Public Const ModeZero = 0, ModeOne = 1, DesignCase2 = 2, DesignCase3 = 3, DesignCase4 = 4, DesignCase5 = 5
         ''' <summary>
         ''' plotting foundation
         ''' </summary>
@@ -48,12 +46,11 @@ Partial Module FootingModule
 #End Region
 
 #Region "Alternative Designing"
-        Public Const FirstPhase = 0, LateralGroupMultiple = 1
 #End Region
 #Region "FEM Designing - Rigid"
 
 
-        Public Const Drained = 0, SideFirst = 1, SideSecond = 2
+        Public Const SideSecond = 2
 #End Region
 
 

@@ -1,7 +1,5 @@
 Partial Module FootingModule
     Partial Public Class Footing
-        Public Const ShapeRectangular As Integer = 0
-        Public Const ModeZero As Integer = 0
 
         ''' <summary>
         ''' A Method For Calculation Bearing Capacity

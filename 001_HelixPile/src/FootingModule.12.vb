@@ -1,6 +1,5 @@
 Partial Module FootingModule
     Partial Public Class Footing
-        Public Const ShapeRectangular As Integer = 0
 
         Public Function FOOT_Ng(ByVal mms As Integer, ByRef gama_1 As Double, ByRef cp As FormulaFormatting.FractionBuilder) As Object
             Dim Ng As Double

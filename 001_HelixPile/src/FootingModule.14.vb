@@ -1,10 +1,7 @@
 Partial Module FootingModule
     Partial Public Class Footing
 
-        Public Const ShapeRectangular As Integer = 0
-        Public Const ModeZero As Integer = 0
 
-        Public Const FirstPhase As Integer = 0
 
         Public Function FOOT_Fgi(ByVal nq As Integer, ByRef fi As Double, ByVal iq_OR_Kq As Double, ByRef CT As Double, ByRef Sp As Double, ByRef dl1 As Double, ByRef dB As Double, ByRef PHI1 As Double, ByRef PHI2 As Double, ByRef eg As FormulaFormatting.FractionBuilder) As Double
             FOOT_Fgi = 1

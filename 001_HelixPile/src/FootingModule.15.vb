@@ -4,9 +4,6 @@ Partial Friend Module FootingModule
 
     Partial Public Class Footing
 
-        Public Const ShapeRectangular As Integer = 0
-        Public Const ModeZero As Integer = 0
-        Public Const NoDirection As Integer = -1
 
         Public Sub GetPositiveLoadingDirections(ByRef ar0 As Int32, ByRef cg0 As SummaryTableBuilder.DesignSection, ByRef bo0 As Int32, ByRef ad0 As Int32, ByRef ao0 As Int32)
             If GetLoadAxial(ar0, False) < 0 Then

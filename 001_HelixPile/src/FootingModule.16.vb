@@ -6,8 +6,6 @@ Partial Module FootingModule
 
 
     Partial Public Class Footing
-        Public Const ShapeRectangular As Integer = 0
-        Public Const ModeZero As Integer = 0
         Public Sub drawLoad(momentX, loadX, momentY, drawScale, loadScale, originX, originY)
             Dim arrowDirection As Double = BinaryResources.GetDouble(8)
             Dim heightFactor As Double = BinaryResources.GetDouble(102)

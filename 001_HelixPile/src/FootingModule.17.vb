@@ -2,8 +2,6 @@ Partial Module FootingModule
 
     Partial Class Footing
 
-        Public Const ShapeRectangular As Integer = 0
-        Public Const ModeZero As Integer = 0
 
 
         ''' <summary>

@@ -2,8 +2,6 @@ Imports System.Math
 
 Partial Module FootingModule
     Partial Public Class Footing
-        Public Const ShapeRectangular As Integer = 0
-        Public Const ModeZero As Integer = 0
 
         Public Function GenerateSlabStripSummaryTable(ByRef PIR As ProjectInfoHelper.ProjectInfo2) As String(,)
 

@@ -5,27 +5,22 @@ Partial Module FootingModule
     Partial Public Class Footing
         Public id As Integer
         Public MaterialType As Integer = 0
-        Public Const ShapeRectangular As Integer = 0, ShapeCircular As Integer = 1
 
-        Public Const ModeZero As Integer = 0, ModeOne As Integer = 1, DesignCase2 As Integer = 2, DesignCase3 As Integer = 3, DesignCase4 As Integer = 4, DesignCase5 As Integer = 5
 
         Public Piles As New List(Of FootingPile)
         Public RES As New DeformationPlotHelpers.PileCapResults
         Public LoadType As Integer = 0
         Public MyLoads As New List(Of Loads.LoadGroup)
-        Public Const FirstPhase As Integer = 0, LateralGroupMultiple As Integer = 1
         Public LateralGroupMode As Integer = FirstPhase
         Public VerticalGroupMode As Integer = FirstPhase
 
-        Public Const NoDirection As Integer = -1, Drained As Integer = 0, SideFirst As Integer = 1, PartialSafety As Integer = 2, FullSafety As Integer = 2, SideSecond As Integer = 2
 
-        Public TreatAsPileRaft As Boolean, IgnorePileCapWeight As Boolean, RigidPerimeterConnection As Boolean = False
+        Public TreatAsPileRaft As Boolean, RigidPerimeterConnection As Boolean = False
 
         Public Const PileRaftPileMethodLinear As Integer = 0, PileRaftPileMethodNonlinear As Integer = 1
 
         Public PileRaftSoilSpringMethod As Integer = PileRaftPileMethodLinear
         Public PileRaftLateralResMethod As Integer = PileRaftPileMethodLinear
-        Public Const RenderAll As Integer = 0, DecimalPlaces As Integer = 1
 
         Public SlabSprings As New List(Of HelixPile.slabSpring)
         Public RestrainSlabSprings As New List(Of HelixPile.slabSpring)

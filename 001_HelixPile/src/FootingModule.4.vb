@@ -4,11 +4,8 @@ Partial Module FootingModule
 
     Partial Public Class Footing
 
-        Public Const ShapeRectangular As Integer = 0
 
-        Public Const ModeZero As Integer = 0
 
-        Public Const NoDirection As Integer = -1
 
 
         ''' <summary>Draws the footing on a rotated axis (side view)</summary>

@@ -4,8 +4,6 @@ Partial Module FootingModule
 
     Partial Public Class Footing
 
-        Public Const ShapeRectangular As Integer = 0
-        Public Const ModeZero As Integer = 0
 
         Public Sub DrawFullAreaLoadSide(ByRef g As Graphics, ByRef Ht As Double, ByVal FirstXpt As Integer, ByVal FirstYpt As Integer, ByRef GS As GraphDrawing2.GraphSettings, ByVal USL_FullLoad As ProjectInfoHelper.ProjectInfo2, ByVal Scale As Double, ByRef IsMinimisedLayout As Boolean, ByRef GscaleTransp As Integer, ByRef myfont As Font, ByVal col As Color, ByRef Xmax As Double, ByRef Xmin As Double, ByRef ymax As Double, ByRef IsOutlineDraw As Boolean)
             'PURPOSE:  DRAW VECTOR OF ARROWS FOR NIL OR INDIVIDUAL LOAD  TYPES

@@ -398,7 +398,6 @@ Partial Module FootingModule
             SectionGraphics.Add(a1)
         End Sub
 
-        Public Const ShapeRectangular As Integer = 0
     End Class
 
 

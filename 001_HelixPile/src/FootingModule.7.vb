@@ -1,7 +1,6 @@
 Option Explicit On
 Partial Module FootingModule
     Partial Class Footing
-        Public Const ShapeRectangular As Integer = 0
 
         ''' <summary>
         ''' Scales the footing's lengths and per-combination loads by the factors in UNITS, then

@@ -2,7 +2,6 @@ Imports System.Xml
 
 Partial Module FootingModule
     Partial Public Class Footing
-        Public Const ShapeRectangular As Integer = 0 '0 and 1 are also used in frmFootingGeometry form.
         ' 0: Use the equations which considers the location of the footing centroid with respect to the depth of piles in the calculations.
         '1: Use the equations which ignores the location of the footing centroid with respect to the depth of piles. For fixed head piles
         Public Sub FootingToString(ByRef Str As String, ByRef Cmm As String, ByRef Ver As Double)

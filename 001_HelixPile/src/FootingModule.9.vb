@@ -3,7 +3,6 @@ Partial Module FootingModule
 
     Partial Public Class Footing
 
-        Public Const ShapeRectangular As Integer = 0
 
         Public Sub WriteXML(ByRef writer As System.Xml.XmlWriter, ByRef cID As String, Optional uName As String = "Footing")
             writer.WriteStartElement(uName)

@@ -1,6 +1,5 @@
 Partial Friend Module PileAnalysisModule3
     Partial Public Class PileAnalysisSettings
-        Public Const ExposureClassNone As Integer = 0
 
         Function UsesEC7pileRfactors(ByRef I_Stage As Integer, ByRef SF As SummaryTableBuilder.DesignSection, ByRef Index As Integer, ByRef Options As PileAnalysisSettings) As Boolean
 

@@ -3,14 +3,11 @@ Partial Module PileAnalysisModule3
     Partial Public Class DepthMultiplierTable
         'Pile group properties
 
-        Public UseDefaultCurves As Boolean = False
-        Public MultipliersLoaded As Boolean = False
 
         'COMMON properties
 
         'PY Options
 
-        Public UseOriginalPY As Boolean = True
         Public ExtraLoadValues As New List(Of Double)
 
         Public Sub New(ByRef U As ProjectInfoHelper.ProjectInfo2)

@@ -37,10 +37,6 @@ Partial Module PileAnalysisModule3
         ''' ExposureClassification holds one of these four values. New() sets it from the resource
         ''' table, and CopyTo carries it over.
         ''' </summary>
-        Public Const ExposureClassNone As Integer = 0
-        Public Const ExposureClassMild As Integer = 1
-        Public Const ExposureClassModerate As Integer = 2
-        Public Const ExposureClassSevere As Integer = 3
 
         ''' <summary>
         ''' Holds one of the constants below. Return_Friction_Factor switches on it.
@@ -49,8 +45,6 @@ Partial Module PileAnalysisModule3
         Public IncludeTipResistance As Boolean
 
 
-        Public Const FormulationDefault As Integer = 0
-        Public Const FormulationAlternate As Integer = 1
         Public Const ShaftFrictionOption2 As Integer = 2
         Public Const ShaftFrictionOption3 As Integer = 3
         Public Const ShaftFrictionOption4 As Integer = 4

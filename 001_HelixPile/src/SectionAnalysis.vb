@@ -36,19 +36,10 @@ Partial Module SectionAnalysis
 
 
         Public Slices As New List(Of HelixPile.classPolygonSlice)
-        Public Rebars() As RebarPoint
         Public ShearRebars As New List(Of SliceGroup)
 
-        Public SecondaryRebars() As RebarPoint
-        Public Strains() As Double
-        Public Capacities() As Double
 
-        Public Depths() As Double
-        Public Eccentricities() As Double
-        Public Curvatures() As Double
 
-        Public Diameters() As Double
-        Public AxialArray() As Double
         Public BarMaterials() As SlabDesign.ConcreteCheckResults
         Public Nodes() As HelixPile.sNodeCl
         Public IsActive() As Boolean

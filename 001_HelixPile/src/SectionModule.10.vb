@@ -3,11 +3,9 @@ Partial Friend Module SectionModule
     Partial Public Class ConcreteSection
 
         '-Section Definitions------------------------------------------------------------
-        Public Const ClearanceTypeFixed As Integer = 0
         '---------------------------------------------------------------------------------
         '---------------------------------------------------------------------------------
 
-        Public Const FirstLayer As Integer = 1
         Public Const SlabLayerTop As Integer = 0
 
         Public Const ShearFactor As Integer = 3

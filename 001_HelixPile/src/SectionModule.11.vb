@@ -1,10 +1,8 @@
 Partial Module SectionModule
     Partial Public Class ConcreteSection
-        Public Const ClearanceTypeFixed As Integer = 0
 
 
 
-        Public Const FirstLayer As Integer = 1
 
         Public Function returnTotalprestressForce() As Double
             Dim Fp As Double = Nothing

@@ -4,7 +4,6 @@ Imports System.Linq
 Partial Module SectionModule
 
     Partial Public Class PrestressParameters
-        Public Const MatKindZero As Integer = 0, MatKindOne As Integer = 1, MatKindTwo As Integer = 2
 
         Public Sub ReadXML(ByRef Nodes As Xml.XmlNodeList)
             For Each Node As Xml.XmlNode In Nodes
@@ -165,7 +164,7 @@ Partial Module SectionModule
     Partial Public Class ConcreteSection
 
         Public ClearanceType As Integer = 0
-        Public Const ClearanceTypeFixed As Integer = 0, ClearanceTypeVariable As Integer = 1 'clearance type
+        Public Const ClearanceTypeVariable As Integer = 1 'clearance type
 
         Public nLbot As Integer
 
@@ -184,8 +183,8 @@ Partial Module SectionModule
 
         Public Prestress As New PrestressParameters
 
-        Public Const SideLeft As Integer = 0, FirstLayer As Integer = 1, ModeTwo As Integer = 2
-        Public Const SlabLayerTop As Integer = 0, SlabLayerMiddle As Integer = 1, SlabLayerBottom As Integer = 2, ShearFactor As Integer = 3
+        Public Const SideLeft As Integer = 0
+        Public Const SlabLayerMiddle As Integer = 1, SlabLayerBottom As Integer = 2
 
         Public HasFlangeLayer As Boolean
 

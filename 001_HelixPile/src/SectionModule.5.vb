@@ -3,8 +3,6 @@ Partial Module SectionModule
         'A basic template cross-section
         '
 
-        Public Const ClearanceTypeFixed As Integer = 0
-        Public Const ClearanceTypeVariable As Integer = 1
 
         'Material Properties
         '
@@ -24,8 +22,6 @@ Partial Module SectionModule
 #Region "T-sections side bar definition"
 #End Region
 
-        Public Const CircularDivisor As Integer = 11
-        Public Const FirstLayer As Integer = 1
 
         Public Function ReturnTotalLongBarArea() As Double
             If PrestressType() = 1 Then

@@ -4,7 +4,6 @@ Partial Module SectionModule
         'must be consistent with those defined in clsMaterialSectionManager.mgr_sections
         'any changes here must be synchronized there
 
-        Public Const ClearanceTypeFixed As Integer = 0
 
         '----------------
         ' I section properties
@@ -17,12 +16,7 @@ Partial Module SectionModule
         '-------------------------------------
 
         'define parameters to be used for axial forces
-        Public Const LengthDecimals As Integer = 2
-        Public Const AreaDecimals As Integer = 3
-        Public Const StressDecimals As Integer = 7
-        Public Const InertiaDecimals As Integer = 8
         'define parects position
-        Public Const FirstLayer As Integer = 1, ModeTwo As Integer = 2
 
         Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             ElasticModulus *= U.E

@@ -1,8 +1,6 @@
 Partial Module SectionModule
     Partial Class ConcreteSection
 
-        Public Const ClearanceTypeFixed As Integer = 0
-        Public Const InertiaCoefficient As Integer = 10
 
 
         Public Sub SetDefaultConcreteSections_for_Columns(ByRef Sections As ConcreteSection(), ByRef ConcreteLib As MaterialRoutines.Material(), ByRef steelLib As MaterialRoutines.Material())

@@ -4,7 +4,6 @@ Partial Module SectionModule
 
         '-THIS IS GOING TO BE REMOVED
 
-        Public Const ClearanceTypeFixed As Integer = 0
 
         '-THESE ARE ABOUT TO BE MOVED TO STEELBEAM STRUCTURE
         '-THESE ARE ABOUT TO BE MOVED TO STEELBEAM STRUCTURE
@@ -19,7 +18,6 @@ Partial Module SectionModule
 
         'ADDED IN VERSION 2.609-----------------------------------------------------
 
-        Public Const FirstLayer As Integer = 1
 
         Public Sub SlabToString(ByRef text As String, ByRef bsec As ConcreteSection, ByRef sep As String, ByRef version As Double)
             If bsec.Name = "" Then bsec.Name = ""

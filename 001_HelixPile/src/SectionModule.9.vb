@@ -9,7 +9,6 @@ Partial Module SectionModule
 
     Partial Public Class ConcreteSection
 
-        Public Const ClearanceTypeFixed As Integer = 0
 
         ' ''''''''''''''''''''''''''''''''''''''''''''''''
 

@@ -16,7 +16,6 @@ Partial Module SectionModule
     Public ConcreteGrades() As JointStore.Joint
     Public ElementDetails() As SlabReinforcement.SlabPoint
 
-    Public Const ModeNone As Integer = 0, ModeBottom As Integer = 1, ModeCustom As Integer = 2  'Donotchange these values
 
 #End Region
 

@@ -4,10 +4,6 @@ Partial Friend Module SettlementFitting
     Partial Public Class FitState
 
         ' Constants for calibration thresholds
-        Private Const PlungeLoadFraction As Double = 0.4
-        Private Const PlungeMinRatio As Double = 0.2
-        Private Const SlopeEndFraction As Double = 0.4
-        Private Const ShaftRatio As Double = 0.333
 
         ''' <summary>
         ''' Represents calibration results and targets

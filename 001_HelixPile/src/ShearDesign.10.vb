@@ -4,7 +4,6 @@ Partial Module ShearDesign
 
 
         Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
         Public Function Return_V1(ByRef concreteSection As SectionModule.ConcreteSection,
                                   ByRef text As String,

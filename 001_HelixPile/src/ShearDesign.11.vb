@@ -10,7 +10,6 @@ Partial Module ShearDesign
         ''' <summary>
         ''' Normal Force
         ''' </summary>
-        Public Const BaseScale = 1
 
 #Region "Minimum shear reinforcement"
 

@@ -1,7 +1,6 @@
 Partial Module ShearDesign
     Partial Public Class ShearCalculator
 
-        Public Const AlternateCount As Integer = 6
 
         Public Sub Calculate_Shear_Reinforcement_for_Beam_Section(ByRef b As SectionModule.ConcreteSection, ByRef t As String, ByRef p As ProjectInfoHelper.ProjectInfo2, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByRef f As FormulaFormatting.FractionBuilder, ByRef ok As Boolean, ByRef CHECK_Asw As Boolean, ByRef Vu As Double, ByRef phi As Double, ByRef Av_max As Double, ByRef bar_size As Integer, ByRef Vc_acting_force As Double)
             If code.IsACI = True Then

@@ -1,6 +1,5 @@
 Partial Friend Module ShearDesign
     Partial Public Class ShearCalculator
-        Public Const ShearCoefficient As Integer = 6
 
 #Region "Code"
         Public Sub Calc_Beff(ByRef B As SectionModule.ConcreteSection,

@@ -2,7 +2,6 @@ Imports System.Math
 
 Partial Module ShearDesign
     Partial Public Class ShearCalculator
-        Public Const ShearCoefficient As Integer = 6
         Public Const IndexTwentyThree As Integer = 23
         ''' <summary>
         ''' Return mx demand in each direction; column is about y- axis; known that .b is positive

@@ -4,7 +4,6 @@ Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const ShearCoefficient As Integer = 6
         Public Const FiveCount As Integer = 5
 
         ''' <summary>

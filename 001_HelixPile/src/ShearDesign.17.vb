@@ -3,7 +3,6 @@ Partial Module ShearDesign
     Partial Public Class ShearCalculator
 
         Public Const SlotIndex14 As Integer = 14
-        Public Const IndexTwentyThree As Integer = 23
         Public Const SlotIndex24 As Integer = 24
         Public Const SlotIndex25 As Integer = 25
         Public Const SlotIndex26 As Integer = 26

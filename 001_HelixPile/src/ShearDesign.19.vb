@@ -1,10 +1,6 @@
 Partial Module ShearDesign
     Partial Public Class ShearCalculator
 
-        Public Const ModeZero As Integer = 0
-        Public Const BaseScale As Integer = 1
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
         'Get the reinforcement on the column
         Public Sub Calculate_Shear_Reinforcement_for_Column(ByRef Section As SectionXmlHelper.ConcreteElement, ByRef Report As FormulaFormatting.FractionBuilder, ByRef gConc As ConcreteCodeDefaults.ConcreteCode, ByRef Design As ProjectInfoHelper.ProjectInfo2)

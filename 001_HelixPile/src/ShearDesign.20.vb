@@ -3,7 +3,6 @@ Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const ShearCoefficient As Integer = 6
 
 
         Public Function Return_Fyd_slab_with_string(ByRef slab As SlabReinforcement.RcSlab, ByRef sectionIndex As Integer, ByRef gammaS As Double, ByRef formula As FormulaFormatting.FractionBuilder) As Double

@@ -1,7 +1,6 @@
 Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
-        Public Const AlternateCount As Integer = 6
 
 
         Public Function Slab_Return_As_min(ByRef b As SlabReinforcement.RcSlab, ByRef php As Integer, ByRef As_min_Nom As Double, ByRef As_min_calc As Double, ByRef pd_Req As Double,

@@ -3,7 +3,6 @@ Imports DeepEx
 
 Partial Module ShearDesign
     Partial Public Class ShearCalculator
-        Public Const AlternateCount As Integer = 6
 
         ''' <summary>
         ''' Asv.min , Smax

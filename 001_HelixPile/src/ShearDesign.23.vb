@@ -2,7 +2,6 @@ Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const AlternateCount As Integer = 6
 
         Public Sub Calculate_Provided_Reinf_slabs_Two_Way(ByRef VSlab As SlabReinforcement.RcSlab, ByRef iSlab As Integer, ByRef VTxt As String _
                                       , ByRef VCrack As Double, ByRef Units As ProjectInfoHelper.ProjectInfo2, ByRef Frm_Print_Rpt As FormulaFormatting.FractionBuilder, ByRef DCd As ConcreteCodeDefaults.ConcreteCode, ByRef ChSecReinf() As MaterialRoutines.Material)

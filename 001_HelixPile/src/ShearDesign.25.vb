@@ -5,7 +5,6 @@ Partial Module ShearDesign
 
 #Region "Extend definitions"
 
-        Public Const BaseScale As Integer = 1
 
 #End Region
 

@@ -2,7 +2,6 @@ Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const AlternateCount As Integer = 6
 
         Public Function Slab_MaxSecondaryReinforcementSpacing(ByRef slab As SlabReinforcement.Slab, ByRef spacingBase As Double, ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef report As FormulaFormatting.FractionBuilder, ByRef code As ConcreteCodeDefaults.ConcreteCode) As Double
 

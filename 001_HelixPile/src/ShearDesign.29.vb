@@ -3,13 +3,6 @@ Imports System.Math
 Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
-        Public Const IndexThree As Int32 = 3
-        Public Const FourCode As Int32 = 4
-        Public Const HundredValue As Int32 = 100
-        Public Const DepthDivisor As Int32 = 11
-        Public Const IndexFifteen As Int32 = 15
-        Public Const IndexSixteen As Int32 = 16
-        Public Const IndexSeventeen As Int32 = 17
 
 
         Public Function Return_maximun_bar_diameter_for_Beam(ByRef aa_cai As SectionXmlHelper.ConcreteElement, ByRef aa_dam() As SectionXmlHelper.ConcreteElement, ByRef Plast_Res_Of_Node() As JointStore.Joint, ByRef aa_od As ConcreteCodeDefaults.ConcreteCode, ByRef ocr As String, ByRef workLog As FormulaFormatting.FractionBuilder, ByRef DB As ProjectInfoHelper.ProjectInfo2) As Double

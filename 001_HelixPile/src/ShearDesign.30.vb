@@ -2,7 +2,6 @@ Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const BaseScale As Integer = 1
 
 #Region "Longitudinal reinf column"
         ' Goal: Dimension: cm2 cm, it calculates necessary longitudinal reinforcement of a column

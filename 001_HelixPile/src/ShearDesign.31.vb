@@ -2,8 +2,6 @@ Partial Module ShearDesign
 #Region "Beam Shear Reinforcement"
 
     Partial Public Class ShearCalculator
-        Public Const ModeZero As Integer = 0
-        Public Const BaseScale As Integer = 1
 
         ''' <summary>
         ''' Σε αυτή τη Sub υπολογίζεται ο οπλισμός διάτμησης 

@@ -1,9 +1,6 @@
 Partial Module ShearDesign
     Partial Public Class ShearCalculator
 
-        Public Const BaseScale As Integer = 1
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
         Public Sub Calc_shear_reinf_beam_one_section_EC8(ByRef Rv As SectionXmlHelper.ConcreteElement, ByRef m As Double, ByRef pw_req As Double, ByRef pw As Double, ByRef Vdes As Double, ByRef Sw As Double, ByRef L_cr As Double, ByRef Hclear As Double, ByRef f1 As ConcreteCodeDefaults.ConcreteCode, ByRef f_zat As Double, ByRef fi_w As Double, ByRef Sw_max As Double, ByRef Sw_prev As Double, ByRef Rebar_dist As Double, ByRef BeamSW As ProjectInfoHelper.ProjectInfo2, ByRef fp As Double, ByRef QCA As String, ByRef L_clear As Double, ByRef StahovatELCN As FormulaFormatting.FractionBuilder)
 

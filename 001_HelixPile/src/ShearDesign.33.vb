@@ -2,11 +2,6 @@ Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const ModeZero As Integer = 0
-        Public Const BaseScale As Integer = 1
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
-        Public Const IndexTwentyThree As Integer = 23
 
         Public Sub Calculate_Shear_Reinforcement_for_One_Column_EC8(ByRef Lines() As SectionXmlHelper.ConcreteElement, ByRef n1 As Integer, ByRef n_b_sorted() As SectionXmlHelper.ConcreteElement, ByRef Check_l_u_H As Boolean, ByRef Mater As ConcreteCodeDefaults.ConcreteCode, ByRef Utot As ProjectInfoHelper.ProjectInfo2, ByRef NC_DC As Boolean, ByRef r As FormulaFormatting.FractionBuilder, ByRef n_Col_Flan As MaterialRoutines.Material(), ByRef n_Col_Web As MaterialRoutines.Material(), ByRef u As ProjectInfoHelper.ProjectInfo2, ByRef Enot As CountryLookup.ProjectModel)
             Dim txt As String

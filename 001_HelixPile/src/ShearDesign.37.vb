@@ -2,10 +2,6 @@ Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const ModeZero As Integer = 0
-        Public Const BaseScale As Integer = 1
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
         Public Sub Calculate_TB_TC_TD_S_Spectrum_parameters(ByRef SoilType As Integer, ByRef SpectrumType As Integer, ByRef TB As Double, ByRef TC As Double, ByRef TD As Double, ByRef S As Double)
 

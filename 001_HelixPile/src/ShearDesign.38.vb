@@ -2,9 +2,6 @@ Imports System.Math
 
 Partial Module ShearDesign
     Partial Public Class ShearCalculator
-        Public Const BaseScale As Integer = 1
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
         Public Function AS_ReturnConcreteShearArea(ByRef W As SectionModule.ConcreteSection, ByRef Below As Boolean, ByRef Report As FormulaFormatting.FractionBuilder, ByRef Worksheet As ProjectInfoHelper.ProjectInfo2) As Double
             If W.Type = BinaryResources.GetInt(IndexFifteen) Then

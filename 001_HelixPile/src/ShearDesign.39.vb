@@ -4,8 +4,6 @@ Partial Friend Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
         Public Function ACI_318_Shear_stress_vc_times_Factor(ByRef bw As Double,
                                                            ByRef Formula As FormulaFormatting.FractionBuilder,

@@ -1,9 +1,6 @@
 Partial Friend Module ShearDesign
 
     Partial Public Class ShearCalculator
-        Public Const BaseScale As Integer = 1
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
         Function ACI_ShearReinforcementSpacing(ByRef Vs As Double, ByRef VC As Double, ByRef bw As Double, ByRef Avds_bw As Double, ByRef points As FormulaFormatting.FractionBuilder, ByRef IOS As ProjectInfoHelper.ProjectInfo2) As Double
             Dim S2 As Double = BinaryResources.GetDouble(306)

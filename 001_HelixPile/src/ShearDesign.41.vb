@@ -2,8 +2,6 @@ Option Strict Off
 
 Partial Module ShearDesign
     Partial Public Class ShearCalculator
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
         Public Function ACI_Column_MaximumReinforcement(ByRef col As SectionModule.ConcreteSection, ByRef A As FormulaFormatting.FractionBuilder, ByRef unit As ProjectInfoHelper.ProjectInfo2) As Double
 

@@ -3,8 +3,6 @@ Imports System.Math
 Partial Module ShearDesign
     Partial Public Class ShearCalculator
 
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
         ' ============================================================
         ' ACI 318-19 — Size Effect Factor for Beam Shear

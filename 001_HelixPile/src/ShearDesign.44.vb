@@ -6,7 +6,6 @@ Imports CBIOS.NET
 Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
-        Public Const AlternateCount As Integer = 6
 
         'ACI318 Section And Reinforcement Functions
         Public Function RECT_Simple_RebarStress(ByRef sec As SectionModule.ConcreteSection, ByRef fc As MaterialRoutines.Material, ByRef Stl As MaterialRoutines.Material, ByRef D As ProjectInfoHelper.ProjectInfo2, ByRef Asxx As Double, ByRef fy As Double, ByVal qcstt As Double, Optional ByRef CoeWCircle As Double = 1) As Double

@@ -1,9 +1,6 @@
 Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
-        Public Const IndexTwentyThree As Integer = 23
 
         Public Function AREMA_AvMin(ByRef d As Double, ByRef solution As FormulaFormatting.FractionBuilder, ByRef rho As Double,
                                     ByRef code As ConcreteCodeDefaults.ConcreteCode, ByRef Aw As Double, ByRef s As Double,

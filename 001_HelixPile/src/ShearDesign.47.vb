@@ -1,8 +1,6 @@
 Partial Module ShearDesign
     Partial Public Class ShearCalculator
 
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
         '----------------------Columns--------------------
 #Region "Columns"

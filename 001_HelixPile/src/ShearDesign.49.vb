@@ -2,8 +2,6 @@ Partial Friend Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
         Private Function IS456_Vs_COL(ByRef Area_mm2 As Double, ByRef Fy_MPa As Double, ByRef Depth_mm As Double, ByRef D_mm As Double, ByRef Code As Double, ByRef Rep As FormulaFormatting.FractionBuilder, ByRef U As ProjectInfoHelper.ProjectInfo2) As Double
             Dim AsForChannel As Double

@@ -3,7 +3,6 @@ Partial Friend Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const AlternateCount As Integer = 6
 
 
         Public Function AREMA_2021_Shear_stress_vc(ByRef f_c As Double, ByRef myProcedure As FormulaFormatting.FractionBuilder, ByRef T_u As Double, ByRef VuFactor As Double, ByRef Nu As Double, ByRef A_g As Double, ByRef rho_w As Double, ByRef d As Double, ByRef UnitLibrary As ProjectInfoHelper.ProjectInfo2, ByRef Mu As Double, ByRef Vu As Double, IsAfterDetailing As Boolean) As Double

@@ -2,7 +2,6 @@ Imports System.Math
 
 Partial Module ShearDesign
     Partial Public Class ShearCalculator
-        Public Const AlternateCount As Integer = 6
 
         Public Function ACI_Vu_CIRCOL(ByRef Rebar As SectionModule.ConcreteSection, ByVal Height As Double, ByVal Pu As Double, ByRef CapacityL1 As Boolean,
                                ByRef OverStress As Boolean, ByRef Message As String, ByVal Unit As Integer,

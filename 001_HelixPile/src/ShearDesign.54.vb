@@ -2,7 +2,6 @@ Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const AlternateCount As Integer = 6
 
 #Region "Design -> Section Design -> Columns"
 #Region "Calculations"

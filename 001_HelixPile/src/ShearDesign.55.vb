@@ -1,6 +1,5 @@
 Partial Module ShearDesign
     Partial Public Class ShearCalculator
-        Public Const ShearCoefficient As Integer = 6
 
         Public Function AS_Vu_CIRCOL(ByRef concreteSection As SectionModule.ConcreteSection,
                                      ByVal moment As Double,

@@ -2,7 +2,6 @@ Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const ShearCoefficient As Integer = 6
 
         Public Function CSA_Vcap_Rect_Slab(ByRef r As SectionModule.ConcreteSection, ByRef t As ConcreteCodeDefaults.ConcreteCode, ByRef v As FormulaFormatting.FractionBuilder, ByRef RectReinf As Boolean, ByRef s As ProjectInfoHelper.ProjectInfo2, ByRef pk As BeamLoadFunctions.BeamLoad) As Object
 

@@ -4,8 +4,6 @@ Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
         Public Function CSA_Vu_CIRCOL(ByRef Conc As SectionModule.ConcreteSection, Pu As Double, Mu As Double, ByRef Ev As Boolean, ByRef WasLoad As Boolean, ByRef string_data As String, Comb As Integer, ByRef Vr_comb As Double, ByRef Potential_Crit_Sec As Boolean, ByRef ReinforcementStirups As ConcreteCodeDefaults.ConcreteCode, d As Double, ByRef NotSeismic As Boolean, ByRef Report As FormulaFormatting.FractionBuilder, ByRef UnitType As ProjectInfoHelper.ProjectInfo2) As Double
 

@@ -4,8 +4,6 @@ Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
 
         Public Function CSA_23_2019_Shear_stress_vr_TwoWay(ByRef bo As Double, ByRef Vv As FormulaFormatting.FractionBuilder, ByRef fc As Double, ByRef st_unit As ProjectInfoHelper.ProjectInfo2) As Double

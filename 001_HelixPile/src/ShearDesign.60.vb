@@ -2,8 +2,6 @@ Partial Friend Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const BaseScale As Integer = 1
-        Public Const AlternateCount As Integer = 6
 
 #Region "Class Function"
 

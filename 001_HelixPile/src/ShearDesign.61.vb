@@ -612,8 +612,6 @@ Partial Module ShearDesign
         ''' These constants are resource indices passed to GetDouble, not the numeric values used in
         ''' the formulas.
         ''' </summary>
-        Public Const BaseScale As Integer = 1
 
-        Public Const IndexTwentyThree As Integer = 23
     End Class
 End Module

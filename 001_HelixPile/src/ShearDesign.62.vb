@@ -2,7 +2,6 @@ Partial Module ShearDesign
 
     Partial Public Class ShearCalculator
 
-        Public Const BaseScale As Integer = 1
 
         ''' <summary>
         ''' Returns the R240 curve as a list of points, with X scaled by the depth factor and Y read

@@ -7,8 +7,6 @@ Partial Module ShearDesign
     '''    Combined bending and axial force
     Partial Public Class ShearCalculator
 
-        Public Const ModeZero As Integer = 0
-        Public Const BaseScale As Integer = 1
 
 #Region "Optimize Slabs"
 

@@ -161,9 +161,6 @@ Partial Module ShearDesign
             Return resistance
         End Function
 
-        Public Const ShearCoefficient = 6
-        Public Const AlternateCount = 6
-        Public Const IndexTwentyThree = 23
 
     End Class
 

@@ -1,8 +1,6 @@
 Partial Friend Module ShearDesign
 
     Partial Public Class ShearCalculator
-        Public Const ShearCoefficient As Integer = 6
-        Public Const AlternateCount As Integer = 6
 
         Public Function Return_Vmin(ByRef ksi1 As Double, ByRef ksi2 As Double,
                                ByRef ocr As String,

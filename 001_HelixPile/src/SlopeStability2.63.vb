@@ -2,9 +2,7 @@ Partial Module SlopeStability2
 	Partial Public Class Slice
 		'----------------------------------------------------------------------------------------
 
-		Public Gap As Double, Head As Double, CosBaseAngle As Double, ArrowLength As Double, Load As Double, Depth2 As Double, DeltaX As Double, Depth3 As Double, LeftHead As Double, RightHead As Double,
-			ForceInclination As Double, ExternalLoad As Double, UpliftForce As Double, Drag As Double, FrictionAngle As Double, Cohesion2 As Double, ForwardIncrement As Double, Eta As Double, RightSurfaceY As Double, Kappa As Double,
-			Surcharge As Double, Elevation As Double, MomentCoefficientLeft As Double, Abscissa As Double, PressureUp As Double, PressureDown As Double, LeftAnchorForce As Double, [Exit] As Double, Entry As Double, Reaction As Double, Heel As Double
+		Public Gap As Double
 
 
 		''' <summary>

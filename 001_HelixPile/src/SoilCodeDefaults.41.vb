@@ -478,7 +478,6 @@ Partial Module SoilCodeDefaults
         Public Const CodeValue16 As Integer = 16
         Public Const CodeValue17 As Integer = 17
         Public Const TiebackLimit As Integer = 18
-        Public Const CaseLimit As Integer = 19
         Public Const CodeValue20 As Integer = 20
         Public Const CodeValue21 As Integer = 21
         Public Const CodeValue22 As Integer = 22

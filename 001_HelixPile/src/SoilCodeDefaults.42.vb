@@ -1,10 +1,6 @@
 Partial Module SoilCodeDefaults
 
     Partial Public Class GeneralCodeMode
-        Public Const SlotCount As Int32 = 3
-        Public Const ReferenceDepth As Int32 = 11
-        Public Const DefaultDepth As Int32 = 12
-        Public Const TiebackLimit As Int32 = 18
 
         Public FS_ULT As Double = BinaryResources.GetDouble(9)
         Public ModeValueK As Double = BinaryResources.GetDouble(475)

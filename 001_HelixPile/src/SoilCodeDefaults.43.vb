@@ -1,6 +1,5 @@
 Partial Module SoilCodeDefaults
     Partial Public Class GeneralCodeMode
-        Public Const CaseLimit As Integer = 19
 
         Public Sub UpdateList(ByRef combo1 As Object, ByRef codeModes() As GeneralCodeMode)
 

@@ -6,7 +6,6 @@ Imports DeepEngine
 
 Partial Friend Module StageArrayUtils
 
-    Public Const Unit As Integer = 1
 
     Public Sub Recheck_SupportLengths(ByRef Supports As List(Of SoilReinforcement.Support), ByRef Stages As List(Of StageListHelpers.StageSettings), ByRef MyLog As ProjectInfoHelper.ProjectInfo2, ByRef mProject As SummaryTableBuilder.DesignSection, ByRef ProjectParameters As CountryLookup.ProjectModel)
         If Supports.Count = 0 Then Exit Sub

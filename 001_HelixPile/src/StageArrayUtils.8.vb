@@ -1,6 +1,4 @@
 Partial Module StageArrayUtils
-    Public Const Unit As Integer = 1
-    Public Const LastIndex As Integer = 3
 
     Public Sub CheckSupportCoordinatesForSoldierPileCut(ByRef support As SoilReinforcement.Support, ByRef section As SummaryTableBuilder.DesignSection, ByRef project As CountryLookup.ProjectModel)
         If WallDesign.TrimWall(project.Walls(section.Walls(support.WallIndex).MyWall.MyWallIndex), project.GeneralInfo) Then

@@ -1,7 +1,5 @@
 Partial Friend Module StageArrayUtils
-    Public Const Unit As Integer = 1
     Public Const ModeTwo As Integer = 2
-    Public Const LastIndex As Integer = 3
     Public Const ModeFour As Integer = 4
 
     ''' <summary>

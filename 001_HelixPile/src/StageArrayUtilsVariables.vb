@@ -1,9 +1,5 @@
 Partial Module StageArrayUtils
 
-    Public Const Unit As Integer = 1
-    Public Const ModeTwo As Integer = 2
-    Public Const LastIndex As Integer = 3
-    Public Const ModeFour As Integer = 4
 
     ''' <summary>
     ''' Finds where the line through (x0, y0) with the given slope meets the polyline xs/ys. It

@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function Check_SteelBeam_LRFD_2(ByRef Sec As SteelBeamXml.SteelBeamSection, ByRef Beam As SteelBeamXml.BeamCheckData, ByRef Loads As SteelCodes.SteelCode, ByRef pFu_Strength As String, ByVal Pu As Double, ByVal Muxx As Double, ByVal Muyy As Double) As Double
             Dim PuPn As Double = Math.Abs(Pu / Beam.Pa)

@@ -2,7 +2,6 @@ Partial Friend Module SteelDesignChecks
 
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         Private Function IS800_Classify_Pipe(ByRef section As SteelBeamXml.SteelBeamSection, ByRef yieldStrength As Double, ByRef unitSystem As Integer, ByRef builder As FormulaFormatting.FractionBuilder, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef axialForce As Double) As Integer
             Dim limitPlastic, limitCompact, limitSemiCompact, ratio As Double

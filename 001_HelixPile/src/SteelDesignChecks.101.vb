@@ -3,7 +3,6 @@ Imports System.Math
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
 
         Private Function IS800_Moment_Mdz(ByRef section As SteelBeamXml.SteelBeamSection, ByRef yieldStrength As Double, ByRef designStrength As Double, ByRef steelCode As SteelCodes.SteelCode, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef sectionClass As Integer, ByRef loadCase As Integer, ByRef gammaM0 As Double, ByRef builder As FormulaFormatting.FractionBuilder, ByRef otherValue As Double, ByRef shearCapacity As Double, ByRef shearForce As Double, ByRef checkData As SteelBeamXml.BeamCheckData) As Double

@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Private Function IS800_Moment_Mdy(ByRef section As SteelBeamXml.SteelBeamSection, ByRef yieldStress As Double, ByRef designStress As Double, ByRef steelCode As SteelCodes.SteelCode, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef sectionClass As Integer, ByRef mode As Integer, ByRef safetyFactor As Double, ByRef builder As FormulaFormatting.FractionBuilder, ByRef demand As Double, ByRef shearCapacity As Double, ByRef shearForce As Double, ByRef checkData As SteelBeamXml.BeamCheckData) As Double
 

@@ -1,6 +1,5 @@
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Private Function IS800_Moment_Mndy_weakAxis(ByRef section As SteelBeamXml.SteelBeamSection, ByRef yieldStress As Double, ByRef stressFactor As Double, ByRef steelCode As SteelCodes.SteelCode, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef checkMode As Integer, ByRef gammaM0 As Double, ByRef builder As FormulaFormatting.FractionBuilder, ByRef plasticMoment As Double, ByRef demand As Double) As Double
             'Local variables

@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Private Function IS800_Moment_Mndz_StrongAxis(ByRef section As SteelBeamXml.SteelBeamSection, ByRef yieldStrength As Double, ByRef strengthFactor As Double,
                                                           ByRef steelCode As SteelCodes.SteelCode, ByRef info As ProjectInfoHelper.ProjectInfo2,

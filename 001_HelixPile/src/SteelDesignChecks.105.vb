@@ -1,6 +1,5 @@
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function IS800_Check9322_1(ByRef HF As Double, ByRef FY As Double, ByRef NT As Double, ByRef GM As Double, ByRef AC As Double, ByRef AS2 As Double, ByRef T As Double, ByRef UM As Double, ByRef N As Double, ByRef FR As FormulaFormatting.FractionBuilder, ByRef OP As ProjectInfoHelper.ProjectInfo2) As Double
             Dim NDF As Double = HF / FY + NT * GM * Math.Abs(AC) / AS2 + T * Math.Abs(UM) / N

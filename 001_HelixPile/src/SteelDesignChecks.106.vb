@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Sub AREMA_2021_ALLOWABLE_BeamCheck(ByRef Section As SteelBeamXml.SteelBeamSection, ByRef W As SteelCodes.SteelCode, ByRef SteelDesign As BeamLoadFunctions.BeamLoad, ByRef MemberDesignSteel As SteelBeamXml.BeamCheckData, ByRef Text As String, ByRef DesignOutputs As FormulaFormatting.FractionBuilder, ByRef UserInputs As ProjectInfoHelper.ProjectInfo2)
 

@@ -2,7 +2,6 @@ Partial Friend Module SteelDesignChecks
 
     Partial Public Class BeamChecker
 
-        Public Const ClassOne = 1
 
         Public Function AREMA_2021_Fa_Bending(ByRef L As Double, ByRef X As SteelBeamXml.SteelBeamSection, ByRef Y As ProjectInfoHelper.ProjectInfo2, ByRef Z As FormulaFormatting.FractionBuilder, ByRef Section As String, ByRef Param As Double, ByRef Major As Boolean, ByRef Lb As Double) As Double
             Dim Fa As Double = 0.55 * X.Fy

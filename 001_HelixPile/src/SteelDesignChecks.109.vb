@@ -5,7 +5,6 @@ Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
         ' AREMA 2021 Section 15.6: Combined Bending and Axial Compression - Moment Requirements & 15.6.1.3: 15.6.1.5 Combined Bending About Both Axes
         ' name: AREMA_2021_SteelCheck
-        Public Const ClassOne As Integer = 1
 
         Public Function AREMA_2021_SteelCheck(ByRef section As SteelBeamXml.SteelBeamSection, ByRef checkData As SteelBeamXml.BeamCheckData, ByRef steelCode As SteelCodes.SteelCode, ByRef axialForce As Double, ByRef momentX As Double, ByRef momentY As Double, ByRef axialCapacity As Double, ByRef momentCapacityX As Double, ByRef momentCapacityY As Double, ByRef formula As FormulaFormatting.FractionBuilder, ByRef allowMomentX As Double, ByRef allowMomentY As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2) As Double
             Dim axialRatio As Double = axialForce / axialCapacity

@@ -1,7 +1,6 @@
 Imports System.Math
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function StrongAxisMomentCapacity(ByRef S As SteelBeamXml.SteelBeamSection, ByRef L As SteelBeamXml.BeamCheckData, ByRef F As SteelCodes.SteelCode, ByRef s_BendingX As String) As Double
             Dim Mu As Double

@@ -11,7 +11,6 @@ Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         Public Sub AISC_360_22_BeamCheck(ByRef prSection As SteelBeamXml.SteelBeamSection, ByRef plShell As SteelCodes.SteelCode, ByRef ARM As BeamLoadFunctions.BeamLoad, ByRef StressRatio As SteelBeamXml.BeamCheckData, ByRef sFormula As String, ByRef gc As FormulaFormatting.FractionBuilder, ByRef exCLS As ProjectInfoHelper.ProjectInfo2)
             Dim sResult As String

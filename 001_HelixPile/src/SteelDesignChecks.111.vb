@@ -2,7 +2,6 @@ Imports System.Math
 
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function Fu_Comp_AISC_360_22(ByRef section As SteelBeamXml.SteelBeamSection, ByRef Memb As SteelBeamXml.BeamCheckData, ByRef Load As SteelCodes.SteelCode, ByRef SavedData_Buckling As String, ByRef Checks As FormulaFormatting.FractionBuilder) As Double
             Dim L As Double = Max(Max(Memb.Lx, Memb.Ly), Memb.Lb)

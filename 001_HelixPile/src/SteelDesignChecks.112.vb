@@ -3,7 +3,6 @@ Imports System.Math
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
 #Region "Flexural And Torsional Buckling Of Composite Members"
         Public Function AISC_360_22_LamdaComposite(ByRef SectionParameter As SteelBeamXml.SteelBeamSection, bInquiringWeb As Boolean, ByRef ComponentData As FormulaFormatting.FractionBuilder) As Double

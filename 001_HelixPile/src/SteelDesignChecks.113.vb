@@ -1,6 +1,5 @@
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
         Public Function AISC_360_22_Fcr_E3_E4(ByRef Lc As Double, ByRef Sec As SteelBeamXml.SteelBeamSection, ByRef mbr As SteelBeamXml.BeamCheckData, ByRef byttxt As String, ByRef Eblm As FormulaFormatting.FractionBuilder, ByRef MFy As Double, ByRef FTF As Double, ByRef Fyz As Double, Optional ByVal ofY As String = "22") As Double
             Dim checkTorsion As Boolean, MFe As Double, MFcrc As Double, strAppend As String, HTF As Double, FYMd As Double
             FYMd = BinaryResources.GetDouble(955) * Math.Pow((Sec.E / Sec.Fy), BinaryResources.GetDouble(17))

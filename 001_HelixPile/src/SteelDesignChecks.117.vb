@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function AISC_360_22_C1(ByRef A_Section As SteelBeamXml.SteelBeamSection, ByRef REPORT As FormulaFormatting.FractionBuilder) As Double
             Dim Ratio1 = BinaryResources.GetDouble(1) + BinaryResources.GetDouble(43) * (A_Section.A + A_Section.FlexuralStiffness) / (A_Section.A + A_Section.FlexuralStiffness + A_Section.Ac)

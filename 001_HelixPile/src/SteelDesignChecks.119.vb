@@ -5,9 +5,6 @@ Partial Friend Module SteelDesignChecks
     ''' </summary> 
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Int32 = 1
-        Public Const ClassTwo As Int32 = 2
-        Public Const ClassThree As Int32 = 3
         Public Function Optimize_Steel_Beam(ByRef BeamSec As SteelBeamXml.SteelBeamSection, ByRef FL As BeamLoadFunctions.BeamLoad, ByRef Ls As SteelBeamXml.BeamCheckData, ByRef PropName As String, ByRef SP As SteelCodes.SteelCode, ByVal UseBeamLibrary As Boolean, ByVal SymmetryC As Boolean, ByVal IntersectionDepthNeg As Double, ByVal IntersectionDepthPos As Double, ByVal County As Int32, ByRef GE As ProjectInfoHelper.ProjectInfo2, ByRef Layer As Int32, ByRef Tag As Int32, ByRef Angle As Double, ByRef Superstructures() As MaterialRoutines.Material, ByRef TotalUpdate As Int32, ByVal WithCheck As Boolean, Optional ByVal allowableForces As List(Of Double) = Nothing, Optional ByVal assumedEffectiveLength As Double = -1) As Boolean
             Dim ArrSteelPropName() As String
             Dim ArrSteelPropWidth() As Double

@@ -2,7 +2,6 @@ Imports System.Math
 
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Sub LRFD_13_BeamCheck(ByRef Sec As SteelBeamSection, ByRef Fy As SteelCode, ByRef Force As BeamLoad, ByRef Results As BeamCheckData, ByRef MaterialName As String, ByRef RecordText As List(Of String), ByRef lan As ProjectInfoHelper.ProjectInfo2)
             Dim TextToAdd As String = ""

@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function Fu_Tens_LRFD_13(ByRef CurMat As SteelBeamXml.SteelBeamSection, ByRef SectStr As List(Of String)) As Object
 

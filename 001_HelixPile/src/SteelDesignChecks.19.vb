@@ -1,6 +1,5 @@
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Sub AISC_360_10_BeamCheck(ByRef BeamSec As SteelBeamXml.SteelBeamSection, ByRef SteelDesignData As SteelCodes.SteelCode, ByRef LoadComb As BeamLoadFunctions.BeamLoad, ByRef SteelCheck As SteelBeamXml.BeamCheckData, ByRef Report As String, ByRef Report_DC_MPreview As List(Of String), ByRef ReportSetting As ProjectInfoHelper.ProjectInfo2)
             Dim fa As Double = LoadComb.AxialForce / BeamSec.A

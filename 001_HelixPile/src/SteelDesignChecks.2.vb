@@ -2,7 +2,6 @@ Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         Public Sub InsertLoadsAndDimensions(ByRef beamData As SteelBeamXml.BeamCheckData, ByRef load As BeamLoadFunctions.BeamLoad, ByRef _doc As FormulaFormatting.FractionBuilder, ByRef MathSet As ProjectInfoHelper.ProjectInfo2, ByRef isInverted As Boolean)
 

@@ -1,6 +1,5 @@
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function Fu_Tens_AISC_360_10(ByRef section As SteelBeamXml.SteelBeamSection, ByRef lines As List(Of String), ByRef code As SteelCodes.SteelCode) As Object
             Dim parts(BinaryResources.GetInt(20) - 1) As String

@@ -2,7 +2,6 @@ Imports System.Math
 
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Sub AASHTO_ALL_BeamCheck(ByRef prSection As SteelBeamXml.SteelBeamSection, ByRef ModUnbraced As SteelCodes.SteelCode,
                                         ByRef Capacity_DiF As BeamLoadFunctions.BeamLoad, ByRef DesignSectionMode As SteelBeamXml.BeamCheckData, ByRef message As String,

@@ -1,6 +1,5 @@
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne = 1
         Public Function Check_KLR_AASHTO_ALL(ByRef SteelSection As SteelBeamXml.SteelBeamSection, ByRef LoadCombination As BeamLoadFunctions.BeamLoad, ByRef Capacity As SteelBeamXml.BeamCheckData)
             Dim x As Double, y As Double, A As String = ""
             Try

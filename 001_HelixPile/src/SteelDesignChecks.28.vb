@@ -3,7 +3,6 @@ Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
 #Region "Steel Beam AASHTO 2000 LRFD"
         Public Function MuX_AASHTO_2000_LRFD(ByRef steelProfile As SteelBeamXml.SteelBeamSection, ByRef bp As SteelBeamXml.BeamCheckData, ByVal Pmax As Double, ByVal Vux As Double, ByVal Eux As Double, ByRef cF As SteelCodes.SteelCode, ByRef rs_ As String) As Double

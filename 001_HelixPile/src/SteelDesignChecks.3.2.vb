@@ -4,7 +4,6 @@ Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         Public Function AREMA_2021_Fa_Full(ByRef SEC As SteelBeamXml.SteelBeamSection, ByRef EL As SteelBeamXml.BeamCheckData, ByRef specs As ProjectInfoHelper.ProjectInfo2, ByRef prop As FormulaFormatting.FractionBuilder, ByVal Is_Main_Member As Boolean, ByRef CF As Double) As Double
 

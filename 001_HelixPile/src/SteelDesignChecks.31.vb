@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function AASHTO_9TH_PE_TB_FTB(ByRef shape As SteelBeamXml.SteelBeamSection, ByRef Pn As Double, ByRef boltDetails As ProjectInfoHelper.ProjectInfo2, ByRef steelDetails As SteelBeamXml.BeamCheckData, ByRef m_resultSummary As FormulaFormatting.FractionBuilder) As Double
             Dim pu_pe = BinaryResources.GetDouble(886) * shape.E

@@ -2,7 +2,6 @@ Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         Public Function AASHTO_9TH_H_Mny(ByRef secao As SteelBeamXml.SteelBeamSection, ByRef dados As SteelBeamXml.BeamCheckData, ByRef dPar As ProjectInfoHelper.ProjectInfo2, ByRef cr1 As FormulaFormatting.FractionBuilder, ByRef Mny As Double, ByRef mostrarToler As Boolean) As Double
             With cr1

@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function AASHTO_9TH_H_MnxLocal(ByRef mSteelType As SteelBeamXml.SteelBeamSection, ByRef mShape As SteelBeamXml.BeamCheckData, ByRef mDeckType As ProjectInfoHelper.ProjectInfo2, ByRef OCR_Report As FormulaFormatting.FractionBuilder, ByRef Eta_bendingCoefficient As Double) As Double
 

@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function AASHTO_9TH_Channel_Mnx(ByRef SteelSection As SteelBeamXml.SteelBeamSection, ByRef SteelFactors As SteelBeamXml.BeamCheckData, ByRef Force As ProjectInfoHelper.ProjectInfo2, ByRef Mmax_Steps As FormulaFormatting.FractionBuilder) As Double
             Dim Lp As Double = SteelFactors.Lb * SteelFactors.Kx * Force.Scale

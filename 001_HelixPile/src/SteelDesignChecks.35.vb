@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function AASHTO_9TH_H_Mnx_LTB(ByRef A1 As SteelBeamXml.SteelBeamSection, ByRef A2 As SteelBeamXml.BeamCheckData, ByRef A3 As ProjectInfoHelper.ProjectInfo2, ByRef CBiz As Double, ByRef R1 As FormulaFormatting.FractionBuilder, ByRef B3safe As Boolean) As Double
             Dim Mnx_LTB As Double

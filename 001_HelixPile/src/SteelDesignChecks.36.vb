@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         ''' <summary>
         ''' 7.5.3.5.1

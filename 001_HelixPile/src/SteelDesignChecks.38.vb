@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function AASHTO_9TH_H_Mnx(ByRef Section As SteelBeamXml.SteelBeamSection, ByRef CheckData As SteelBeamXml.BeamCheckData, ByRef Material As ProjectInfoHelper.ProjectInfo2, ByRef Report As FormulaFormatting.FractionBuilder, ByRef Rpc As Double, ByRef CompactionCheck As Boolean) As Double
 

@@ -1,7 +1,6 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         Public Function AASHTO_9TH_COMBINED_CHECKS(ByRef fc As SteelBeamXml.SteelBeamSection, ByRef IsLRFD As Boolean, ByRef PositiveSectionType As SteelBeamXml.BeamCheckData, ByRef SH As SteelCodes.SteelCode, ByRef ShapeCode As String, ByVal P As Double, ByVal M2 As Double, ByVal M3 As Double,
                                                    ByRef LogText As FormulaFormatting.FractionBuilder, ByRef k As Double, ByRef L As Double) As Double

@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function AASHTO_9TH_RECT_BARS_Mnx(ByRef Sec As SteelBeamXml.SteelBeamSection, ByRef Mem As SteelBeamXml.BeamCheckData, ByRef Load As ProjectInfoHelper.ProjectInfo2, ByRef Report As FormulaFormatting.FractionBuilder, ByRef MajorAxes As Boolean) As Double
 

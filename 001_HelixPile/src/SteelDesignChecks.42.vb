@@ -5,7 +5,6 @@ Partial Module SteelDesignChecks
 
 #Region "STEEL CLASS"
 
-        Public Const ClassOne As Integer = 1
 
 #End Region
 

@@ -3,7 +3,6 @@ Imports System.Math
 
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
         Private Function EC7_Classify_WebClass_Bending(ByRef A As SteelBeamXml.SteelBeamSection, ByRef tfEpislon As Double, ByRef section06 As Integer, ByRef designDoc As FormulaFormatting.FractionBuilder, ByRef designP As ProjectInfoHelper.ProjectInfo2, Optional ByRef Axial_stress As Double = 0, Optional ByVal infoStrHeader As String = "Web ") As Integer
             Dim ifEqsatisfied As Double
             Dim ifCls1 As Double

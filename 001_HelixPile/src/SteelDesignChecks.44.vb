@@ -1,7 +1,6 @@
 Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Private Function EC7_Classify_WebClass_CompressionAndBending(ByRef SectionB As SteelBeamXml.SteelBeamSection, ByRef fy As Double, ByRef SectionClassGlobal As Integer, ByRef Ned As Double, ByRef EC3params As ProjectInfoHelper.ProjectInfo2, ByRef NEdCombination As BeamLoadFunctions.BeamLoad, ByRef oDetailedReport As FormulaFormatting.FractionBuilder) As Integer
 

@@ -1,6 +1,5 @@
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
 #Region "In_SimpleSection"
         Private Function EC7_Classify_FlangeClass_Compression(ByRef Sect As SteelBeamXml.SteelBeamSection, ByRef ϵ As Double,

@@ -3,7 +3,6 @@ Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         ''' <summary>
         ''' Classifies an H-Beam Flange in Weak Axis Bending and Compression

@@ -2,7 +2,6 @@ Imports System.Math
 
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1, ClassTwo As Integer = 2, ClassThree As Integer = 3
 
         ''' <summary>
         ''' EN1993-1-5__5_1 Kc factor

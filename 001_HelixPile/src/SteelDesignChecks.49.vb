@@ -5,7 +5,6 @@ Imports DeepEngine.Utilities
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         Public Function GetEurocodeClassSheetPile(section As SheetPileTools.SheetPileSection, fy As Double, ByRef steps As FormulaFormatting.FractionBuilder, Optional tr As Double = 0) As Integer
             Dim lambda As Double = Math.Sqrt(235 / fy)

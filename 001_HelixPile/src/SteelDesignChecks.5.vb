@@ -1,6 +1,5 @@
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         ''' <summary>
         ''' Calculates the moment strength by accounting LTB due to unsupported length

@@ -1,7 +1,6 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         Private Function EC7_Combined_Check_Class_1_2(ByRef a_Section As SteelBeamXml.SteelBeamSection, ByRef VEd As Double, ByRef VRd As Double, ByRef MEd_y As Double, ByRef MRd_y As Double, ByRef MEd_z As Double, ByRef MRd_z As Double, ByRef s As FormulaFormatting.FractionBuilder, ByRef o As ProjectInfoHelper.ProjectInfo2, ByRef MnyRd As Double, ByRef MnzRd As Double) As Double
             'Returns Degree of utilization

@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Private Function EC7_ReductionInMomentCap_DueToShear(ByRef VEd As Double, ByRef VcRd As Double, ByRef sb As FormulaFormatting.FractionBuilder, ByRef LRFD As String) As Double
             Dim rM_V_Red As Double = 0

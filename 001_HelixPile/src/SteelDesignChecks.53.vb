@@ -1,7 +1,6 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         'MEMBERS IN COMPRESSION - selection of the buckling curve
         Private Function EC7_ReturnBucklingCurve(ByRef Section As SteelBeamXml.SteelBeamSection, ByRef fy As Double, ByVal Hollow As Boolean, ByRef Prj As ProjectInfoHelper.ProjectInfo2, ByRef Tb As FormulaFormatting.FractionBuilder) As Integer

@@ -9,7 +9,6 @@ Partial Module SteelDesignChecks
 #Region "ENUMS"
 
 
-        Public Const ClassOne As Integer = 1
 
 
 #End Region

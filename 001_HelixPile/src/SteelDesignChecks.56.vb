@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         'Lateral-Torsional Buckling resistance calculation of a unrestrained beam
         'Clause 4.5.3.2 Lateral-torsional buckling Lamda_0 limit value

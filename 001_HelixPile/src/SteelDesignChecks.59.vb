@@ -1,7 +1,6 @@
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         Public Function AS4100_Slenderness_Lamda_Pipe(ByRef Width As Double, ByRef Thickness As Double, ByRef Fy As Double, ByRef Unit_Metric As ProjectInfoHelper.ProjectInfo2, ByRef Par As FormulaFormatting.FractionBuilder) As Double
             Dim AS4100_Slenderness_Lamda_base As Double = BinaryResources.GetDouble(619)

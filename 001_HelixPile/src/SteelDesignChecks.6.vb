@@ -3,7 +3,6 @@ Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
 
 
-        Public Const ClassOne As Integer = 1
 
         'Rutina de Revision para perfiles laminados de Acero---------
         Public Function Fa_Comp_ASD(ByRef P As SteelBeamXml.SteelBeamSection, ByRef Ss As SteelBeamXml.BeamCheckData, ByRef m As SteelCodes.SteelCode, ByRef Fom As String, ByRef TxtR As List(Of String)) As Object

@@ -3,7 +3,6 @@ Partial Friend Module SteelDesignChecks
 
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
 
         Public Sub AS_Slenderness_Limits_Flat_Both_Edges_Sup_Uniform_Comp(ByRef s As SteelBeamXml.SteelBeamSection, ByRef IsFlangePlateGirder As Boolean, ByRef Is_HD_Bolted As Boolean, ByRef Slendernesslimit_local_buckling_lambdaep As Double, ByRef slendernesslimit_local_buckling_lambdaer As Double)

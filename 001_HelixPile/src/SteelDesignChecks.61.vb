@@ -2,7 +2,6 @@ Imports System.Math
 
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne = 1
         Public Function AS4100_alpha_s(ByRef sec As SteelBeamXml.SteelBeamSection, ByRef Membr As SteelBeamXml.BeamCheckData, ByRef bs As ProjectInfoHelper.ProjectInfo2, ByRef L As Double, ByRef fy As FormulaFormatting.FractionBuilder, Optional Lam As Double = -1) As Double
 
 

@@ -3,7 +3,6 @@ Partial Module SteelDesignChecks
 
 #Region "BS 5950 Classify"
 
-        Public Const ClassOne As Integer = 1
 
         Private Sub BS5950_Classify_Section(ByRef Sec As SteelBeamXml.SteelBeamSection, ByRef BSI_Applied_Moment_Load As BeamLoadFunctions.BeamLoad, ByRef Design_Code As ProjectInfoHelper.ProjectInfo2, ByRef Web_Class As Integer, ByRef Flange_Class As Integer, ByRef Section_Class As Integer, ByRef Report As FormulaFormatting.FractionBuilder, ByRef Sec_Doubly_Sym_Along_Y_Axis As Boolean, ByRef Sec_RHS_CFS_Classify_As_CHS As Boolean)
 

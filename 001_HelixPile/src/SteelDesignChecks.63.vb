@@ -2,7 +2,6 @@ Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         Private Function BS5950_Classify_PipeBending(ByRef SC As SteelBeamXml.SteelBeamSection, ByRef pys As Double, ByRef unit As Integer, ByRef FO As FormulaFormatting.FractionBuilder, ByRef funit As ProjectInfoHelper.ProjectInfo2) As Integer
             '2-Classification of cross-sections (BS 5950:2000,page 27,Table 11 )

@@ -3,7 +3,6 @@ Imports System.Math
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
 #Region "Steel EC3 General"
-        Public Const ClassOne As Integer = 1
 #Region "Classifications of Cross-Section "
         Private Function BS5950_Classify_RHS_FlangeClass(ByRef _Section As SteelBeamXml.SteelBeamSection, ByRef fy As Double, ByRef SectionForm As Integer, ByRef _ActionDisplay As FormulaFormatting.FractionBuilder, ByRef _option As ProjectInfoHelper.ProjectInfo2, ByVal Axial_Compression_or_Bending_moment_is_applied As Boolean) As Integer
             '''This method Determine the Section Classification for RHS or SHS Flange Under Compression

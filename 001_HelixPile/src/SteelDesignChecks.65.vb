@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Private Function BS5950_ZxEff_Isection_Class3(ByRef section As SteelBeamSection, ByRef yieldStrength As Double, ByRef unitSystem As Integer, ByRef report As FormulaFormatting.FractionBuilder, ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef isRolledSection As Boolean, ByRef isWeldedSection As Boolean) As Double
 

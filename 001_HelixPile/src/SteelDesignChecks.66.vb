@@ -3,7 +3,6 @@ Imports System.Math
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
 
-        Public Const ClassOne = 1, ClassTwo = 2, ClassThree = 3
 
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths

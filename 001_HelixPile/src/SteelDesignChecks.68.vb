@@ -5,7 +5,6 @@ Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
 #Region "A-13"
 

@@ -1,7 +1,6 @@
 Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Private Function BS5950_Design_CompressionBuckling_NbRd(ByRef CrossSec As SteelBeamXml.SteelBeamSection,
                                                         ByRef Member As SteelBeamXml.BeamCheckData,

@@ -5,7 +5,6 @@ Partial Module SteelDesignChecks
     ''' <remarks>No modificar</remarks>
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         ''' <summary>
         ''' Metodo de ASD

@@ -4,7 +4,6 @@ Imports DevExpress.XtraEditors
 Partial Module SteelDesignChecks
     Partial Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         '//Return Pc based on LamdaEff for Section under Compression ( for curve B )
 

@@ -1,7 +1,6 @@
 Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
         Public Sub AISC_360_16_BeamCheck(ByRef DesAISCSec As SteelBeamXml.SteelBeamSection, ByRef DesAISCMAt As SteelCodes.SteelCode, ByRef DesForce As BeamLoadFunctions.BeamLoad, ByRef AISCMember As SteelBeamXml.BeamCheckData, ByRef Report As String, ByRef Results As FormulaFormatting.FractionBuilder, ByRef Units As ProjectInfoHelper.ProjectInfo2)
             Dim AxialStress As Double = DesForce.AxialForce / DesAISCSec.A
 

@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
         Public Shared Function AISC_36_16_WebIsCompactCompression(ByRef section As SteelBeamXml.SteelBeamSection, ByRef lines As List(Of String)) As Integer
 
             Dim text As String = TextDecoder.Decode("", 62660)

@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 #Region "AISC 360-16"
 
         Public Function Fu_Comp_AISC_360_16(ByRef Section As SteelBeamXml.SteelBeamSection, ByRef Member As SteelBeamXml.BeamCheckData, ByRef Loads As SteelCodes.SteelCode, ByRef FsSide As String, ByRef CurrentReport As FormulaFormatting.FractionBuilder) As Double

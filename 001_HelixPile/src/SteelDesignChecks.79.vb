@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Function GussetPlatePu_AISC_360_16(ByRef section As SteelBeamXml.SteelBeamSection, ByRef check As SteelBeamXml.BeamCheckData, ByRef steelCode As SteelCodes.SteelCode, ByRef units As ProjectInfoHelper.ProjectInfo2, ByRef applyFactor As Boolean, ByRef report As FormulaFormatting.FractionBuilder) As Object
 

@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Sub LRFD_2_BeamCheck(ByRef Section As SteelBeamXml.SteelBeamSection, ByRef BeamLength As SteelCodes.SteelCode, ByRef Effect As BeamLoadFunctions.BeamLoad, ByRef d As SteelBeamXml.BeamCheckData, ByRef Output As String)
             Dim ImportantNote As String = ""

@@ -3,7 +3,6 @@ Imports System.Math
 Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Private Function HK2021_Classify_WebClass(ByRef A As SteelBeamXml.SteelBeamSection, ByRef Fy2 As Double, ByRef Fy_type As Integer, ByRef r As FormulaFormatting.FractionBuilder, ByRef ses As ProjectInfoHelper.ProjectInfo2) As Integer
             Dim E As Double = BinaryResources.GetDouble(1045)

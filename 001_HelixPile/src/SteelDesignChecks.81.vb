@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Private Function HK2021_Classify_PipeBending(ByRef pb As SteelBeamXml.SteelBeamSection, ByRef profile_beta As Double, ByRef mat_PRO As Integer,
                                                      ByRef fy_memoria As FormulaFormatting.FractionBuilder, ByRef nodo As ProjectInfoHelper.ProjectInfo2) As Integer

@@ -2,7 +2,6 @@ Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
 
 
-        Public Const ClassOne As Integer = 1
         Private Function HK2021_Classify_RHS_FlangeClass(ByRef section As SteelBeamXml.SteelBeamSection, ByRef yieldStrength As Double, ByRef gradeIndex As Integer, ByRef report As FormulaFormatting.FractionBuilder, ByRef project As ProjectInfoHelper.ProjectInfo2, ByVal useFirstLimits As Boolean) As Integer
             Dim limitOne As Double
             Dim limitTwo As Double

@@ -1,7 +1,6 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
 #Region "HK 2021 Table"
 

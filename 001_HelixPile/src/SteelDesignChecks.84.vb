@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Private Function HK2021_ZyEff_RSSsection_Class3(ByRef section As SteelBeamXml.SteelBeamSection, ByRef stress As Double, ByRef materialIndex As Integer, ByRef formula As FormulaFormatting.FractionBuilder, ByRef settings As ProjectInfoHelper.ProjectInfo2) As Double
             Dim xLimit1 As Double

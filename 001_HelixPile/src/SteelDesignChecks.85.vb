@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
         Private Function HK2021_Moment_Mb_XX(ByRef section As SteelBeamXml.SteelBeamSection, ByRef strength As Double, ByRef code As SteelCodes.SteelCode, ByRef info As ProjectInfoHelper.ProjectInfo2, ByRef sectionClass As Integer, ByRef resistanceFactor As Double, ByRef report As FormulaFormatting.FractionBuilder, ByRef demandText As String, ByVal capacityText As String, ByRef momentCapacity As Double, ByRef ratio As Double, ByRef ratioLimit As Double) As Double
             Dim unitFactor As Double = info.Ratio * info.Span
             If ratio <= (0.673 * ratioLimit) Then

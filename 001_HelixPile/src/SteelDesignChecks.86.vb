@@ -12,7 +12,6 @@ Imports System.Text
 
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function HK2021_ShearArea_Avx(ByRef SecI As SteelBeamXml.SteelBeamSection, ByRef pi1 As FormulaFormatting.FractionBuilder, ByRef pi2 As ProjectInfoHelper.ProjectInfo2) As Double
             HK2021_ShearArea_Avx = 0

@@ -2,7 +2,6 @@ Imports System.Math
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         ''' <summary>
         ''' This calculates the buckling resistance of an axial compressed members

@@ -1,7 +1,6 @@
 Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1, ClassTwo As Integer = 2, ClassThree As Integer = 3
         Public Function HK_pbuckingStress8_1(ByRef slenderness As Double, ByRef elasticModulus As Double, ByRef designStrength As Double, ByRef project As ProjectInfoHelper.ProjectInfo2, ByVal isWelded As Boolean, ByRef builder As FormulaFormatting.FractionBuilder) As Double
             Dim limitSlenderness As Double = BinaryResources.GetDouble(22) * Math.Sqrt(BinaryResources.GetDouble(10) ^ BinaryResources.GetDouble(11) * elasticModulus / designStrength)
             With builder

@@ -3,7 +3,6 @@ Imports System.Math
 
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
 
         Public Function HK_CompressiveBucklingStrenthPC(ByRef A As SteelBeamXml.SteelBeamSection,

@@ -4,7 +4,6 @@ Partial Friend Module SteelDesignChecks
 
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         Public Function StrongAxisMomentCapacity2(ByRef Section As SteelBeamXml.SteelBeamSection, ByRef Member As SteelBeamXml.BeamCheckData, ByRef Fy As SteelCodes.SteelCode, ByRef msg As String) As Double
             Dim Mr, Lr, X2, Xrb, Xcr, Xpt As Double

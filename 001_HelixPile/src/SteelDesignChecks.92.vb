@@ -3,7 +3,6 @@ Imports System.Math
 Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
         Public Function CalculateBendingResistance(ByRef prp As SteelBeamXml.SteelBeamSection, ByRef psh As SteelBeamXml.BeamCheckData, ByRef pmoment As Integer, ByRef pdp As ProjectInfoHelper.ProjectInfo2, ByRef parg As FormulaFormatting.FractionBuilder) As Double
 
             Dim slendernessratio_Mx As Double = psh.Ly * psh.Ky * pdp.Scale / prp.rY

@@ -1,6 +1,5 @@
 Partial Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function ComputeMomentResistanceReport(ByRef section As SteelBeamXml.SteelBeamSection, ByRef beamData As SteelBeamXml.BeamCheckData, ByRef criteria As Integer, ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef formula As FormulaFormatting.FractionBuilder) As Double
 

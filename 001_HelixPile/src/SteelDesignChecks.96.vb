@@ -5,7 +5,6 @@ Imports System.Math
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
 
-        Public Const ClassOne As Integer = 1
 
         Private Sub IS800_2007_Classify_Section(ByRef Section As SteelBeamXml.SteelBeamSection, ByRef Input As BeamLoadFunctions.BeamLoad, ByRef InputTypes As ProjectInfoHelper.ProjectInfo2, ByRef SectionClassWeb As Integer, ByRef SectionClass As Integer, ByRef SectionClassFlange As Integer, ByRef Report As FormulaFormatting.FractionBuilder)
 

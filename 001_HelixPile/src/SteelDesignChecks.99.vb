@@ -1,6 +1,5 @@
 Partial Friend Module SteelDesignChecks
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
 
         Public Function IS800_Classify_FlangeWeakAxialAndBending(ByRef steelSection As SteelBeamXml.SteelBeamSection, ByRef fy As Double, ByRef eps As Double, ByRef HwallTot As Double, ByRef h_sCrt As Double, ByRef GroupOfMaterial As ProjectInfoHelper.ProjectInfo2, ByRef myReport As FormulaFormatting.FractionBuilder) As Integer
 

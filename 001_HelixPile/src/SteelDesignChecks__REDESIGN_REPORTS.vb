@@ -3,7 +3,6 @@ Imports DeepEx2.PostProcessing.AASHTO
 Partial Module SteelDesignChecks
 
     Partial Public Class BeamChecker
-        Public Const ClassOne As Integer = 1
         Function AASHTO_9th_A_EFFECTIVE(ByRef section As SteelBeamXml.SteelBeamSection, ByRef flangeOption As Integer, ByRef webOption As Integer,
                                         ByRef report As FormulaFormatting.FractionBuilder,
                                         ByRef info As ProjectInfoHelper.ProjectInfo2,

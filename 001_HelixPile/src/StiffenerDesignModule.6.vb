@@ -1,8 +1,5 @@
 Partial Module StiffenerDesignModule
     Partial Public Class StiffenerDesigner
-        Public Const ModeNone As Int32 = 0
-        Public Const ModeOne As Int32 = 1
-        Public Const ModeTwo As Int32 = 2
         Public Function LRFDEquationK1_6_7(ByRef connection As SteelConnection.ConnectionInput, compressionForce As Double, tensionForce As Double, ByRef results As SteelConnection.ConnectionResults) As List(Of SteelConnection.StiffenerEquation)
             Dim rPHI As Double = BinaryResources.GetDouble(3068) ' Strength Reduction Factor
             'Equation K1-6; Compression

@@ -12,7 +12,6 @@ Partial Module StrutHelpers
 
 
         'AXIAL SPACING
-        Public Const TypeOne As Integer = 1
 
         Public MySupport As SoilReinforcement.Support
 

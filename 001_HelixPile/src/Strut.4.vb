@@ -3,7 +3,6 @@ Partial Module StrutHelpers
 
     Partial Public Class Strut
 
-        Public Const TypeOne As Integer = 1
 
         ''' <summary>
         ''' StageProperties must not be Nothing. An exact search returns the entry whose MyN equals

@@ -21,7 +21,6 @@ Partial Module StrutHelpers
         Public IsActive() As Boolean
         Public GENERALTYPE As Integer
 
-        Public Const TypeOne As Integer = 1
         Public Const TypeTwo As Integer = 2
         Public Const TypeThree As Integer = 3
         Public Const TypeFour As Integer = 4

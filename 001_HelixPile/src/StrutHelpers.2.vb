@@ -6,7 +6,6 @@ Partial Module StrutHelpers
 
 #Region "Enumerations"
 
-        Public Const TypeOne As Integer = 1
         Public Const ModeZero As Integer = 0
         Public Const ModeOne As Integer = 1
 

@@ -1,7 +1,6 @@
 Partial Module StrutHelpers
     Partial Public Class Strut
 
-        Public Const TypeOne As Integer = 1
 
         ''' <summary>
         ''' Draws one strut line per interval point found along a wall perimeter, using the strut's

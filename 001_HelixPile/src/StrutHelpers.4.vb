@@ -4,7 +4,6 @@ Imports STRUCTLIB_CONSTANTS_AND_ENUMS
 Partial Module StrutHelpers
 
     Partial Class Strut
-        Public Const TypeOne As Integer = 1
 
         ''' <summary>
         ''' This method places both ends of the strut for its GENERALTYPE, then moves the ends for

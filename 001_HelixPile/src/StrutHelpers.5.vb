@@ -1,6 +1,5 @@
 Partial Module StrutHelpers
     Partial Public Class Strut
-        Public Const TypeOne As Integer = 1
 
         ' this function calculates the angle in YZ plane of this brace 
         Public Function MyAngleZ(ByRef Nodes As List(Of NodeTools.Node), ByRef Walers As List(Of WalerAnalysis.Waler), ByRef IsTopSupport_inStage As Boolean, ByRef Perimeters As List(Of WallModel.WallPerimeter), ByRef GI As CountryLookup.ProjectModel) As Double

@@ -7,7 +7,6 @@ Partial Module StrutHelpers
 
         '       Indicator for activity of the strut
 
-        Public Const TypeOne As Integer = 1
 
         '============================================
 

@@ -3,7 +3,6 @@ Imports System.Math
 Partial Module StrutHelpers
     Partial Public Class Strut
 
-        Public Const TypeOne As Integer = 1
 
         Public Function OptimizeStrut3D(ByRef stage As Integer, ByRef sections As StrutFunctions.StrutSection(), ByRef message As String, ByRef code As SteelCodes.SteelCode, optionA As Boolean, optionB As Boolean, ByRef limitA As Double, ByRef limitB As Double, ByRef limitC As Double, ByRef limitD As Double, ByRef limitE As Double, ByRef limitF As Double, ByRef limitG As Double, ByRef limitH As Double, ByRef resultIndex As Integer, ByRef loadFactor As Double, ByRef project As CountryLookup.ProjectModel) As Boolean
             Dim check As New SteelBeamXml.BeamCheckData

@@ -7,7 +7,6 @@ Partial Module StrutHelpers
         '--------------------------------------------
         '-----------------------------
         '---------------------------------------------------------GENERATE GENERAL ARRAY OF STRUTS
-        Public Const TypeOne As Integer = 1, TypeTwo As Integer = 2, TypeThree As Integer = 3
         '-----------------------------------------------------------------------------
 
         Public Sub ReadXML(ByRef nodelist As XmlNodeList)

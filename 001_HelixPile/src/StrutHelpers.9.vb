@@ -1,7 +1,6 @@
 Partial Module StrutHelpers
     Partial Public Class Strut
 
-        Public Const TypeOne = 1
 
         'it will also return the nodes to draw
         Function GetStubEndStartCoordinates(ByRef project As CountryLookup.ProjectModel) As List(Of NodeTools.Node)

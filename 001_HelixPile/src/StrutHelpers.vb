@@ -17,7 +17,6 @@ Partial Module StrutHelpers
     Partial Public Class Strut
         Public HYDcomponents As New List(Of HydraulicComponent)
         Public Const NoneType = 0
-        Public Const TypeOne = 1
         Public LengthPTS As New List(Of NodeSupport.Node)
         Public AttachedStartPlateTag As String = ""
         Public AttachedEndPlateTag As String = ""

@@ -3,7 +3,6 @@ Partial Module StrutHelpers
         '0=generic
         '1=strutpile
         '2=wall
-        Public Const TypeOne As Integer = 1
         Public Function Return_StressCheckColor(ByRef xStage As Integer, ByRef bCheckFS() As Boolean, ByRef IsStaticComb As Boolean, ByRef StTypeStress As Boolean, ByRef StrutPileTypes As List(Of StrutModel.Strut)) As System.Drawing.Color
             Dim setFS As Integer = 0
             Dim b_UseFS As Boolean

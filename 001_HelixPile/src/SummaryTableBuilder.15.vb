@@ -1,6 +1,5 @@
 Partial Module SummaryTableBuilder
 
-    Public Const ModeNone As Integer = 0
 
     Public Sub PerformExcavation(ByVal ProjectNumber As Integer, ByRef i As StageListHelpers.StageSettings, ByRef exX() As Double, ByVal exY() As Double)
 

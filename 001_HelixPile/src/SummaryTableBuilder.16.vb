@@ -1,7 +1,6 @@
 Imports DeepExCloud.DXC
 Imports System.Text.Json
 Partial Friend Module SummaryTableBuilder
-    Public Const ModeNone = 0
 
     Public Sub AdjustSurfaceLoads(ByRef sp As DesignSection)
         Dim i As Integer

@@ -1,5 +1,4 @@
 Partial Module SummaryTableBuilder
-    Public Const ModeNone As Integer = 0
 
     Public Function ResetResultDataSeriesSettingsLanguage(ByRef Chart_Geotech1() As GraphDrawing2.SeriesStyle, ByRef nut1 As Integer)
         Try

@@ -1,5 +1,4 @@
 Partial Module SummaryTableBuilder
-    Public Const ModeNone As Integer = 0
 
     Public Sub PrintStageSketch(ByRef e As System.Drawing.Printing.PrintPageEventArgs, ByVal stage As Integer _
                           , ByRef Data As StageListHelpers.StageSettings, ByRef grid As ProjectInfoHelper.ProjectInfo2, ByRef ZGraph As GraphDrawing2.GraphSettings _

@@ -1,7 +1,6 @@
 Imports System.Math
 
 Partial Module SummaryTableBuilder
-    Public Const ModeNone As Integer = 0
 
     Public Sub DrawTieback(ByRef g As Graphics, ByVal sp As SoilReinforcement.Support, ByVal cl As Calculations.Tieback, ByVal i As Integer, ByVal LEdge As Integer, ByVal TopEdge As Integer, ByRef t As GraphDrawing2.GraphSettings, ByVal tool As ProjectInfoHelper.ProjectInfo2, ByRef isPrinting As Boolean, ByRef ColorCode As Integer, ByRef isPrinting_stress As Boolean, ByRef stress_type As Integer, ByRef txtFont As Font)
         Dim tempPen As New Pen(Color.DimGray)

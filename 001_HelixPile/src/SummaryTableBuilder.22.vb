@@ -1,5 +1,4 @@
 Partial Module SummaryTableBuilder
-    Public Const ModeNone As Integer = 0
 
     '"UpdateExcavationStagesOnlyPile" Is used to update retaining wall excavation Stages images
     Public Sub UpdateExcavationStagesOnlyPile(ByRef MyProject As DesignSection, ByRef g As Graphics, ByRef LeftMargine As Integer, ByRef TopMargin As Integer, ByRef SoilDrawScale As StageListHelpers.StageSettings, ByRef GeneralDrawScale As ProjectInfoHelper.ProjectInfo2,

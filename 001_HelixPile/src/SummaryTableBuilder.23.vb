@@ -1,6 +1,5 @@
 Partial Module SummaryTableBuilder
 
-    Public Const ModeNone As Integer = 0
 
     Public Sub UpdateExcavationStagesOnlyPileLateral(ByRef MySection As DesignSection, ByRef G As Graphics, ByRef xShift As Integer, ByRef ysh As Integer, ByRef Set_Color As StageListHelpers.StageSettings, ByRef ProjInfo As ProjectInfoHelper.ProjectInfo2, ByRef g_Set As GraphDrawing2.GraphSettings, ByRef SIdx As Integer, ByVal x_Shift As Integer, ByVal y_Shift As Integer, ByVal ShowAnchorLoadTable As Boolean, ByVal ShowStrutLoadtable As Boolean, ByRef UseWBB As Boolean, ByRef IsRedundant As Boolean(), ByRef Nexp As Integer, ByRef ShowBuilding As Boolean, ByRef LoadDrawingParameter As CylinderDrawings.PileRenderer, ByRef UseMultiplecodes As Boolean, ByRef NResultSegment As Integer, ByRef NsegmentStart As Integer, ByRef Resultstring As String, ByRef StepbyStepLabel As Integer)
 

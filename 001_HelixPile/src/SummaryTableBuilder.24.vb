@@ -1,6 +1,5 @@
 Partial Module SummaryTableBuilder
 
-    Public Const ModeNone As Integer = 0
 
     Public Sub DetermineSlabSupportCombinations(ByRef MyFDN As SoilReinforcement.Support, ByRef TS As Integer, ByRef aFx() As Double, ByRef aFy As Double(), ByRef aM As Double(), ByRef aFoS As Double(), ByRef aFx_Stab As Double(), ByRef aM_Stab As Double(), ByRef Y_at_Fy_Min_Sld As Double, ByRef X_at_Fx_Min_M_Stab As Double, IncludeMaxLoadCombs As Boolean)
         Dim nSI As Integer = 19

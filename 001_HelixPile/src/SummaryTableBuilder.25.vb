@@ -5,7 +5,6 @@ Imports GroupBox = System.Windows.Forms.GroupBox
 
 Partial Module SummaryTableBuilder
 
-    Public Const ModeNone As Integer = 0
 
     Public Sub Update_GenTreeStageAssumptions(ByRef tmpROWi As Integer, ByRef tmpSTGi As Integer, ByRef tmpDS() As DesignSection, ByRef myTree As TreeView)
         Dim myText As String

@@ -2,7 +2,6 @@ Imports System.Xml
 
 Partial Module SummaryTableBuilder
 
-    Public Const ModeNone As Integer = 0
 
     Public Sub GetFromXML(ByRef aStr As String)
         UnitConversions.IsCalculated = False

@@ -1,5 +1,4 @@
 Partial Module SummaryTableBuilder
-    Public Const ModeNone As Integer = 0
 
 
     Public Sub GetFirstCountrySettings(

@@ -2,7 +2,7 @@ Partial Module SummaryTableBuilder
 
 #Region "Manage Global"
 
-    Public Const ModeNone As Integer = 0, ModeFirst As Integer = 1, ModeSecond As Integer = 2, ModeThird As Integer = 3
+    Public Const ModeFirst As Integer = 1, ModeSecond As Integer = 2, ModeThird As Integer = 3
 
     Public Sub Copy_DesignSection(ByRef source As DesignSection, ByRef target As DesignSection, option1 As Boolean, option2 As Boolean, option3 As Boolean, option4 As Boolean, option5 As Boolean, option6 As Boolean, copyName As Boolean, skipStageCodes As Boolean, copyLoadCombination As Boolean, option7 As Boolean)
 

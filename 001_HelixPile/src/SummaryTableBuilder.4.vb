@@ -4,7 +4,6 @@ Partial Module SummaryTableBuilder
 #Region "BlackMagic"
 #End Region
 
-    Public Const ModeNone As Integer = 0
 
     Public Sub DrawSurfaceSurcharge(ByRef a As Graphics, b As SurchargeCalculations.Surcharge, ByRef c As List(Of StageListHelpers.StageSettings), d As Integer, e As Integer, f As Integer, ByRef g As GraphDrawing2.GraphSettings,
                                     h As ProjectInfoHelper.ProjectInfo2, i As Double, ByRef j As Boolean, ByRef k As Integer, ByRef l As Font)

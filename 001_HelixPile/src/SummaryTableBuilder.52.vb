@@ -13,7 +13,6 @@ Partial Friend Module SummaryTableBuilder
 
 
 
-        Public Const Code11 As Int32 = 11
 
         Public Sub AddStagesForCPTmethods()
             Dim NumOfStages As Int32 = GetNumberOfStages()

@@ -4,7 +4,6 @@ Partial Module SummaryTableBuilder
 
 #Region "Preparation Functions"
 
-    Public Const ModeNone As Integer = 0
 
 #End Region
 

@@ -1,6 +1,5 @@
 Partial Module SummaryTableBuilder
 
-    Public Const ModeNone As Integer = 0
 
     Public Function WallStringFiberReinforcement(ByRef Wall As WallDesign.Wall, ByRef UT As ProjectInfoHelper.ProjectInfo2) As String
         Dim Str As String = ""

@@ -393,10 +393,6 @@ smrfin:
     Public SectionTitle As String = TextDecoder.Decode("", 63427)
     Public UnitLabel As String = TextDecoder.Decode("", 59497)
     Public ProjectTitle As String = TextDecoder.Decode("", 62070)
-    Public Const ModeNone As Integer = 0
-    Public Const ModeFirst As Integer = 1
-    Public Const ModeSecond As Integer = 2
-    Public Const ModeThird As Integer = 3
     Public Const IndexFirst As Integer = 0
     Public Const IndexSecond As Integer = 1
     Public Const IndexThird As Integer = 2

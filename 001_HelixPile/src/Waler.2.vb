@@ -6,8 +6,6 @@ Partial Module WalerAnalysis
 
         Public StartWalerTag As String
         Public EndWalerTag As String
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
         Public Const AnalysisFull As Integer = 2
         Public ConnectToBracingLine As Boolean
         Public Const ConnectionNone As Integer = 0

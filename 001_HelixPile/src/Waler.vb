@@ -19,10 +19,8 @@ Partial Module WalerAnalysis
         Public StartWalerIndex As Integer
         Public EndWalerIndex As Integer
         Public FrictionReductionMode As Integer
-        Public Const FixityFree As Integer = 0
         Public Const FixityPinned As Integer = 1
         Public Const FixityFixed As Integer = 2
-        Public Const PinNone As Integer = 0
         Public Const SupportPinned As Integer = 1
         Public Tag As String
         Public Const UnitStep As Integer = 1

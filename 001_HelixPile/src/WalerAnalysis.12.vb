@@ -2,9 +2,6 @@ Imports System.Math
 
 Partial Module WalerAnalysis
     Partial Class Waler
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
-        Public Const ConnectionNone As Integer = 0
 
         Private Sub FEM_SolutionWithPinJointsNewTest(ByVal SLC As Integer, ByRef ShowDetails As Boolean,
                                                      ByRef Report As FormulaFormatting.FractionBuilder,

@@ -3,9 +3,6 @@ Imports System.Math
 Partial Module WalerAnalysis
     Partial Public Class Waler
 
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
-        Public Const ConnectionNone As Integer = 0
         Public Const ConnectionOffset As Integer = -4
 
         Private Sub FEM_SolutionFreeEnds(ByVal z As Integer, ByRef ReportResults As Boolean, ByRef RTB As FormulaFormatting.FractionBuilder, ByRef iR As Integer, ByRef iAstrut As Integer, ByRef IAnchor As Integer, ByRef WalerResults As WalerBeamStageResults, ByRef StageSettings As CountryLookup.ProjectModel, ByVal WalerIsConnected As Boolean, ByRef iStartSpan As Integer, ByRef iEndSpan As Integer, ByRef QL As Double, ByVal DoExitVariable As Integer, ByVal DoExitAnchor As Integer, Optional ByVal IsFinalStage As Boolean = False)

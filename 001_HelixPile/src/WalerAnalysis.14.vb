@@ -3,10 +3,6 @@ Imports System.Math
 Partial Module WalerAnalysis
     Partial Public Class Waler
 
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
-        Public Const ConnectionNone As Integer = 0
-        Public Const ConnectionOffset As Integer = -4
 
 
         Private Sub FEM_SolutionFreeEndsNewTest(ByVal walerIndex As Integer,

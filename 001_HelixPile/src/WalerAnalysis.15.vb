@@ -1,8 +1,5 @@
 Partial Module WalerAnalysis
     Partial Public Class Waler
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
-        Public Const ConnectionNone As Integer = 0
 
         Private Sub FEM_Solution(ByVal Combo As Integer, ByRef Trace As Boolean, ByRef write As FormulaFormatting.FractionBuilder, ByRef RowIndex As Integer, ByRef RES As CountryLookup.ProjectModel, ByRef Error_ As Boolean, ByRef StartStrutIndex As Integer, ByRef EndStrutIndex As Integer, ByRef StructureStage As Double, ByVal StartSectionIndex As Integer, ByVal EndSectionIndex As Integer)
             Dim StageIndexes() As Integer

@@ -2,9 +2,6 @@ Partial Module WalerAnalysis
     Partial Public Class Waler
 
 
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
-        Public Const ConnectionNone As Integer = 0
         Private Sub FEM_SolutionNewTest(ByVal stageNo As Integer, ByRef writeReport As Boolean, ByRef report As FormulaFormatting.FractionBuilder, ByRef fixityMode As Integer, ByRef project As CountryLookup.ProjectModel, ByRef fullLength As Boolean, ByRef firstOption As Integer, ByRef secondOption As Integer, ByRef offset As Double, ByVal thirdOption As Integer, ByVal fourthOption As Integer)
             Dim fixitySets As New List(Of WalerFixity)
             Dim lastIndex As Integer = -1

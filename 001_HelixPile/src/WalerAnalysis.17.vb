@@ -4,9 +4,6 @@ Partial Module WalerAnalysis
         ''' The fixity, pin/analysis and connection codes reuse the values 0, 1 and 2. A value alone
         ''' does not tell which group it belongs to.
         ''' </summary>
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
-        Public Const ConnectionNone As Integer = 0
 
         Private Function IntegrateTrapezoidLeft(ByVal designStage As Integer, ByVal endValues() As Double, ByVal startValues() As Double, ByVal loads() As Double, ByVal startIndex As Integer, ByVal endIndex As Integer) As Double
             Dim i As Integer

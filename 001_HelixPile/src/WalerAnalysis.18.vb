@@ -2,9 +2,6 @@ Partial Module WalerAnalysis
     Partial Public Class Waler
 
 
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
-        Public Const ConnectionNone As Integer = 0
 
 
         ''' <summary>

@@ -1,8 +1,5 @@
 Partial Module WalerAnalysis
     Partial Public Class Waler
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
-        Public Const ConnectionNone As Integer = 0
 
         Private Sub PassLoadToSupports(ByRef load_case As Integer, ByRef jnodesConnectedtoWaler As Integer(), ByRef boundaryConnectionCode As Integer(),
                                        ByRef startendCode As Integer(), ByRef kNodeTonWaler As Integer(),

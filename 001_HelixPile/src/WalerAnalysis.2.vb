@@ -4,7 +4,6 @@ Partial Friend Module WalerAnalysis
 
     Partial Public Class Waler
 
-        Public Const FixityFree As Integer = 0
 
         Public Sub WriteToXML(ByRef wn As XmlWriter, ByRef GENNAME As String, ByRef ID As String)
             wn.WriteStartElement(GENNAME)

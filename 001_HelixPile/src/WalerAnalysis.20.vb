@@ -2,7 +2,6 @@ Partial Module WalerAnalysis
 
     Partial Public Class Waler
 
-        Public Const FixityFree As Integer = 0
 
         ''' <summary>
         ''' <para>Passes Axial Loads from a Strut or Raker on to the side walls

@@ -1,8 +1,6 @@
 Partial Module WalerAnalysis
     Partial Public Class Waler
 
-        Public Const FixityFree As Integer = 0
-        Public Const ConnectionOffset As Integer = -4
 
         Public Overloads Sub AdjustAxial(ByRef waleind As Integer, ByRef StartSpace As Integer, ByRef EndSpace As Integer, ByRef addaxialperbay As Double)
             Dim i As Integer

@@ -9,13 +9,10 @@ Partial Module WalerAnalysis
 
     Partial Public Class Waler
 
-        Public Const FixityFree As Integer = 0, FixityPinned As Integer = 1, FixityFixed As Integer = 2
 
-        Public Const PinNone As Integer = 0, SupportPinned As Integer = 1, AnalysisFull As Integer = 2
 
-        Public Const ConnectionNone As Integer = 0, UnitStep As Integer = 1, CheckShear As Integer = 2, ConnectionFull As Integer = 3
 
-        Public Const ConnectionOffset As Integer = -4, FixPointAboveWaler As Integer = -1, DefaultScale As Integer = 1, BackwardDirection As Integer = 0
+        Public Const FixPointAboveWaler As Integer = -1, BackwardDirection As Integer = 0
         Public Sub Draw_Waler_Shears(ByRef gr As System.Drawing.Graphics, ByVal stage As Integer, ByRef walerRes As AnalysisData, ByVal graph As GraphDrawing2.GraphSettings, ByVal valueScale As Double, ByVal originX As Double, ByVal originY As Double, ByRef fillBrush As System.Drawing.SolidBrush, ByRef offset As Double, ByRef units As ProjectInfoHelper.ProjectInfo2, ByRef plotValues As Boolean)
             Dim CursorPen As Pen = System.Drawing.Pens.Black
             Draw_Along_Points(gr, Me.Results, graph, valueScale, originX, originY, fillBrush, CursorPen, offset, Me.Results.RES(stage).VI, Me.Results.RES(stage).VJ, units.Style, units.Material, True, plotValues)

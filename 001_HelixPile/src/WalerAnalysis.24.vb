@@ -10,8 +10,6 @@ Partial Module WalerAnalysis
 
         Public Z As Double
 
-        Public Const FixityFree As Integer = 0
-        Public Const ConnectionNone As Integer = 0
 
 
         Public Sub GenerateSummaryTable(ByRef TableValues(,) As String, ByRef displayheader As Boolean,

@@ -1,13 +1,9 @@
 Partial Module WalerAnalysis
     Partial Public Class Waler
 
-        Public Const FixityFree As Integer = 0
 
-        Public Const PinNone As Integer = 0
 
-        Public Const ConnectionNone As Integer = 0
 
-        Public Const ConnectionOffset As Integer = -4
 
         Public Function OptimizeWaler(ByRef stageIndex As Integer, ByRef wale As WaleSectionModule.WaleSection, ByRef codeIndex As Integer, ByVal firstOption As Boolean, ByVal secondOption As Boolean, ByRef limitA As Double, ByRef limitB As Double, ByRef outputA As Double, ByRef outputB As Double, ByRef outputC As Double, ByRef outputD As Double, ByRef outputE As Double, ByRef outputF As Double, ByRef design As SummaryTableBuilder.DesignSection, ByRef project As CountryLookup.ProjectModel) As Boolean
             Dim criticalStageIndex As Integer = Me.CriticalStage()

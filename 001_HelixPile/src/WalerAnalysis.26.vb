@@ -3,9 +3,6 @@ Imports HelixPile.ObbeNia
 Partial Module WalerAnalysis
     Partial Public Class Waler
 
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
-        Public Const ConnectionNone As Integer = 0
 
         Sub DrawAxisNoteVertical(ByRef pl As Graphics, ByRef bx As Integer, ByRef bY As Integer, ByRef CodeX As Double, ByRef ycod As Double, ByRef GB As GraphDrawing2.GraphSettings, ByRef Mystring As String, ByRef MyBrush As Brush, ByRef MyFont As Font)
             Dim x As Integer

@@ -4,16 +4,6 @@ Imports HelixPile.ObbeNia
 Partial Module WalerAnalysis
 
     Partial Public Class Waler
-        Public Const FixityFree As Int32 = 0
-        Public Const FixityPinned As Int32 = 1
-        Public Const FixityFixed As Int32 = 2
-        Public Const PinNone As Int32 = 0
-        Public Const SupportPinned As Int32 = 1
-        Public Const ConnectionNone As Int32 = 0
-        Public Const UnitStep As Int32 = 1
-        Public Const CheckShear As Int32 = 2
-        Public Const DefaultScale As Int32 = 1
-        Public Const BackwardDirection As Int32 = 0
         Public Const Active As Int32 = 1
 
         ''' <summary>

@@ -4,9 +4,6 @@ Partial Friend Module WalerAnalysis
 
     Partial Public Class Waler
 
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
-        Public Const ConnectionNone As Integer = 0
         Public Function drawSingleJoint(ByVal g As Graphics, ByRef ccVt As sVertexType,
     ByVal Teta As Double, ByVal xsign As Integer, ByVal ysign As Integer,
     ByRef rsp As BeamJackModule.JackBeam, ByRef s As BeamJackModule.JointDimensions, ByRef dm As BeamJackModule.JackBeam, ByVal padLength As Double, ByVal offsetFromPerimeter As Double,

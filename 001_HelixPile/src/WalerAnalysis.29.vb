@@ -1,7 +1,5 @@
 Partial Friend Module WalerAnalysis
     Partial Public Class Waler
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
 
 
         ''' <summary>

@@ -1,8 +1,5 @@
 Partial Module WalerAnalysis
     Partial Public Class Waler
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
-        Public Const ConnectionNone As Integer = 0
 
         ''' <summary>
         ''' Adds point loads to the section with the start and end loads from adjacent walls

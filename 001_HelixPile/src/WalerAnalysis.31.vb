@@ -1,7 +1,5 @@
 Partial Module WalerAnalysis
     Partial Public Class Waler
-        Public Const FixityFree As Integer = 0
-        Public Const PinNone As Integer = 0
 
         Public Overloads Function ArchingAnalysisWithSurfaces3D(ByRef StageIndex As Integer, ByRef myT_MATRIX As SurfaceModel.Surface3D, ByRef myT_MATRIX_3D As SurfaceModel.Surface3D, ByRef myPerimeter As WallModel.WallSegment, ByRef SegmentPoints As List(Of NodeTools.Node), ByRef SegmentList As List(Of GeometryHelpers.NodeWithLayers), ByRef WallTotalThickness As Double, Optional ByVal IgnoreWPIndex As Integer = -1, Optional ObeyToLastStageIndex As Integer = -1) As Double()
 

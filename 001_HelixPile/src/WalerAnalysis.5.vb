@@ -5,7 +5,6 @@ Partial Friend Module WalerAnalysis
     Partial Public Class Waler
 
         '20140316 增加 鋼構件設定
-        Public Const FixityFree As Integer = 0
 
         Public Sub WriteHYDsegToXML(ByRef w As XmlWriter, ByRef NodeName As String, ByRef pname As String, ByRef seg As HydSegment)
             w.WriteStartElement(NodeName)

@@ -7,13 +7,11 @@ Partial Module WalerAnalysis
         ''' <summary>
         ''' Constant value for each strut wall friction calculation method
         ''' </summary>
-        Public Const FixityFree As Integer = 0
 #End Region
 #Region "value changed by workflow"
 #End Region
 #Region "Value Enter By user"
 #Region "Type of Loads"
-        Public Const PinNone As Integer = 0
 #End Region
 #End Region
 #Region "Defined values as input then work flow will changed"

@@ -3,11 +3,8 @@ Partial Module WalerAnalysis
 
 
 
-        Public Const FixityFree As Integer = 0
 
-        Public Const PinNone As Integer = 0
 
-        Public Const ConnectionNone As Integer = 0
 
         Public Sub DrawMomentJoints(ByRef g As Graphics, ByRef n1 As NodeTools.Node, ByRef n2 As NodeTools.Node, ByRef MyProj As GraphDrawing2.GraphSettings, ByRef Ole As ProjectInfoHelper.ProjectInfo2, ByRef LocStart As Double, ByRef LocTop As Double, ByRef MyWallPerimeterOffset As Double, ByRef InvertPerimeterOffset As Boolean, ByRef Zoom_Factor As Double)
             If Me.LocationList.Count = 0 Then Exit Sub

@@ -487,12 +487,10 @@ Partial Module WalerAnalysis
         ''' 0: LocationList is assigned to start of something (Bracing line, extended waler, strut)
         ''' </summary>
         ''' <remarks></remarks>
-        Public Const FixityFree As Integer = 0
         ''' <summary>
         ''' 0= Earth Action comes from Active Wall Segment (Qi)
         ''' </summary>
         ''' <remarks></remarks>
-        Public Const PinNone As Integer = 0
 
     End Class
 End Module

@@ -51,11 +51,9 @@ Partial Module WalerAnalysis
         Public LocationList As New List(Of Double)
         Public EndJointUseMainType As Boolean = False
 
-        Public Const FixityFree As Integer = 0
         Public deltaInterface As Double
 
         Public LoadAnalysisMode As Integer = 0
-        Public Const PinNone As Integer = 0
 
         Public ConnectedBracingLineTag As String
         Public X_START As New NodeTools.Node(False)
@@ -64,11 +62,8 @@ Partial Module WalerAnalysis
         Public CustomAngle As Double
         Public ConnectionTypeToStartWaler As Integer
         Public ConnectionTypeToEndWaler As Integer
-        Public Const ConnectionNone As Integer = 0
-        Public Const ConnectionOffset As Integer = -4
         Public Const FixPointNearWall As Integer = -3
         Public Const FixPointBelowWaler As Integer = -2
-        Public Const FixPointAboveWaler As Integer = -1
         Public StartFixPointType As Integer
         Public EndFixPointType As Integer
         Public Const DefaultMode As Integer = 0
@@ -81,8 +76,6 @@ Partial Module WalerAnalysis
         Public ExtendStartToWalerTag As String = ""
         Public ExtendEndToWalerTag As String = ""
         Public StrutPositionAnalysis As Integer = 0
-        Public Const BackwardDirection As Integer = 0
-        Public Const Active As Integer = 1
 
         Public ConnectionStartIsFixed As Boolean = False
         Public ConnectionEndIsFixed As Boolean = False

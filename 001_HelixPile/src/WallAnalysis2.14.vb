@@ -1,6 +1,5 @@
 Partial Module WallAnalysis2
     Partial Public Class AnalysisSettings
-        Public Const IncrementFixed As Integer = 0, ActiveStage As Integer = 1
 
         ''' <summary>
         ''' Works from ActualStepNum, clamped to 0, down to the last element. ProNo 0 runs the

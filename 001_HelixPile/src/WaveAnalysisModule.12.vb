@@ -3,8 +3,6 @@ Imports System.Math
 
 Partial Module WaveAnalysisModule
     Partial Public Class WaveAnalysisSettings
-        Public Const ModeOne As Integer = 1
-        Public Const ModeFive As Integer = 5
 
         ''' <summary>
         ''' متد محاسبه نرخ سرریز دریایی موج شکن قائم(امواج زیر شکست)

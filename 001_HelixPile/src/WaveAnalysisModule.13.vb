@@ -1,7 +1,5 @@
 Partial Friend Module WaveAnalysisModule
     Partial Public Class WaveAnalysisSettings
-        Public Const ModeOne As Integer = 1
-        Public Const ModeFive As Integer = 5
 
         Public Sub ApplyWavePressuresLeft(ByRef i As Integer, ByRef Cid As WallAnalysis.WallSolver, ByRef max As Double, ByRef Nwater As Double, ByRef mintemp As Double, ByRef maxslope As Double, ByRef minslope As Double)
 

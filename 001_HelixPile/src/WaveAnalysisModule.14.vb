@@ -2,8 +2,6 @@ Partial Module WaveAnalysisModule
 
 
     Partial Public Class WaveAnalysisSettings
-        Public Const ModeOne As Integer = 1
-        Public Const ModeFive As Integer = 5
 
 #Region "Shallow and Dry Berm Dimensions"
         Public Shared Function WaveRunUp_kHBerm_C683(ByVal berm As BermDimensions, ByVal waveHeight As Double, ByVal runupLength As Double, ByRef builder As FormulaFormatting.FractionBuilder, ByRef project As ProjectInfoHelper.ProjectInfo2) As Double

@@ -9,8 +9,8 @@ Imports GMap.NET.MapProviders
 
 Partial Module WaveAnalysisModule
     Partial Public Class WaveAnalysisSettings
-        Public Const ModeOne = 1, ModeTwo = 2, ModeThree = 3, ModeFour = 4
-        Public Const ModeFive = 5, ModeSix = 6
+        Public Const ModeTwo = 2, ModeThree = 3, ModeFour = 4
+        Public Const ModeSix = 6
         ''' <summary>
         ''' Return Mood Degree
         ''' </summary> 

@@ -1,8 +1,6 @@
 Partial Module WaveAnalysisModule
 
     Partial Public Class WaveAnalysisSettings
-        Public Const ModeOne As Integer = 1
-        Public Const ModeFive As Integer = 5
 
         Function PROVERBS_METHOD(ByRef iString As Integer, ByRef p As SummaryTableBuilder.DesignSection, ByRef mySection As WallAnalysis.WallSolver,
                                  ByRef Water_Level As Double, ByRef CrestLevel As Double, ByRef Report As FormulaFormatting.FractionBuilder,

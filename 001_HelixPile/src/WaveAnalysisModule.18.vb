@@ -4,9 +4,7 @@ Partial Friend Module WaveAnalysisModule
 
     Partial Public Class WaveAnalysisSettings
 
-        Public Const ModeOne As Integer = 1
 
-        Public Const ModeFive As Integer = 5
 
         ''' <summary>
         ''' ضریب اختلاط

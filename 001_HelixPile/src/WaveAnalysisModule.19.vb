@@ -4,8 +4,6 @@ Partial Friend Module WaveAnalysisModule
 
 
     Partial Public Class WaveAnalysisSettings
-        Public Const ModeOne As Integer = 1
-        Public Const ModeFive As Integer = 5
 
         ''' <summary>
         ''' Return Overtopping Flow Rate Q [l/s/m] for Dike config with Berm

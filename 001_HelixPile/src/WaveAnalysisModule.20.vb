@@ -3,7 +3,6 @@ Partial Friend Module WaveAnalysisModule
     Partial Public Class WaveAnalysisSettings
 #Region "Utilities and Parameters"
 
-        Public Const ModeOne As Integer = 1
 
         Public Const DefaultVersion As Integer = 1
 

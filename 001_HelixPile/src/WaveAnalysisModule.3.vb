@@ -1,12 +1,6 @@
 Partial Module WaveAnalysisModule
 
     Partial Public Class WaveAnalysisSettings
-        Public Const ModeOne As Integer = 1
-        Public Const ModeTwo As Integer = 2
-        Public Const ModeThree As Integer = 3
-        Public Const ModeFour As Integer = 4
-        Public Const ModeFive As Integer = 5
-        Public Const ModeSix As Integer = 6
         Public Const ModeSeven As Integer = 7
         Public Const PowerExponent As Integer = 11
         Public Const DefaultZero As Integer = 0

@@ -1,7 +1,5 @@
 Partial Module WaveAnalysisModule
     Partial Public Class WaveAnalysisSettings
-        Public Const ModeOne As Integer = 1
-        Public Const ModeFive As Integer = 5
         Public Const ModeEight As Integer = 8
         Public Const SurfaceCalculator As Integer = 1
         Public Const HdesignOptionCode3 As Integer = 3

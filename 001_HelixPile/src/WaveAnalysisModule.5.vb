@@ -1,7 +1,5 @@
 Partial Module WaveAnalysisModule
 	Partial Public Class WaveAnalysisSettings
-		Public Const ModeOne As Integer = 1
-		Public Const ModeFive As Integer = 5
 		Public Const DistanceCode0 As Integer = 0
 		Public Const DistanceCode1 As Integer = 1
 		Public Const DistanceCode2 As Integer = 2

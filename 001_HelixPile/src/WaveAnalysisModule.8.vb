@@ -1,8 +1,6 @@
 Partial Module WaveAnalysisModule
     Partial Public Class WaveAnalysisSettings
 
-        Public Const ModeOne As Integer = 1
-        Public Const ModeFive As Integer = 5
         Public Const DesignMethodCode9 As Integer = 9
         Public Const CosinePhaseFactor As Integer = 10
         Public Const DesignMethodCode12 As Integer = 12

@@ -7,8 +7,6 @@ Partial Module WaveAnalysisModule
 
     Partial Class WaveAnalysisSettings
 
-        Public Const ModeOne As Integer = 1
-        Public Const ModeFive As Integer = 5
 
         Public Sub CalculateWavePressuresSideWalls(ByRef rti As Integer, ByRef oo As SummaryTableBuilder.DesignSection,
                                                    ByRef pr As FormulaFormatting.FractionBuilder, ByRef wall As WallAnalysis.WallSolver,

@@ -1,7 +1,5 @@
 Partial Module WaveAnalysisModule
     Partial Public Class WaveAnalysisSettings
-        Public Const ModeOne As Integer = 1
-        Public Const ModeFive As Integer = 5
 
         Public Function Return_ho(ByRef shapeCode As Integer, ByRef waveHeight As Double, ByRef depth As Double, ByRef designHeight As Double, ByRef waveLength As Double, ByRef steps As FormulaFormatting.FractionBuilder, ByRef length As Double, ByRef rounder As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Shape_Type As Integer = shapeCode

@@ -11,8 +11,6 @@ Partial Module WaveAnalysisModule
         Public ReferenceDepth As Double = BinaryResources.GetDouble(8)
 
         Public Const DesignMethodCode0 = 0
-        Public Const ModeOne = 1
-        Public Const ModeFive = 5
 
         Public LowWaveBaseAssumeUplift As Boolean
         Public LowWaveBaseUplift_UseLandwardValue As Boolean

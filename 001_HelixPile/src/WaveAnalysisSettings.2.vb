@@ -1,7 +1,5 @@
 Partial Module WaveAnalysisModule
     Partial Public Class WaveAnalysisSettings
-        Public Const ModeOne As Integer = 1
-        Public Const ModeFive As Integer = 5
 
         Public Function PROVERBS_METHOD(ByRef ArrayIndex As Integer, ByRef SoildID As SummaryTableBuilder.DesignSection, ByRef MyWall_Index As Integer, ByRef Y_MudLine As Double, ByRef FLEX As Double, ByRef MyReport As FormulaFormatting.FractionBuilder, ByRef ProvMaxAmplitude_Bottom As Integer, ByRef R As CountryLookup.ProjectModel) As Integer
 

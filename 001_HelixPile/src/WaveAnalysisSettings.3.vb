@@ -3,8 +3,6 @@ Imports System.Math
 Partial Module WaveAnalysisModule
     Partial Public Class WaveAnalysisSettings
 
-        Public Const ModeOne As Integer = 1
-        Public Const ModeFive As Integer = 5
 
         Public Shared Function OverTopMethodString(ByRef vm_message As Integer) As String
             Select Case vm_message

@@ -2,8 +2,6 @@ Partial Module WaveAnalysisModule
     Partial Public Class WaveAnalysisSettings
 
 
-        Public Const ModeOne As Integer = 1
-        Public Const ModeFive As Integer = 5
 
         Public Const FlowStageOne As Integer = 1
         Public Const FlowStageTwo As Integer = 2

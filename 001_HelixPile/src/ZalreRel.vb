@@ -14,8 +14,6 @@ Partial Public Class DesignSection
     Public Rmax As Double
     Public Const [Default] As Integer = 1
     Public Const MaxStageCount As Integer = 7
-    Public Const ModeNone2 As Integer = 0
-    Public Const AssumedIndex As Integer = 1
 
     Public Function GenerateMSEtableSummary(ByRef iWall As Integer) As String(,)
 
