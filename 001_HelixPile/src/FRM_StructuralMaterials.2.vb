@@ -3,10 +3,6 @@ Imports System.Xml
 Partial Public Class FRM_StructuralMaterials
     Inherits System.Windows.Forms.Form
 
-    Private _isLoaded As Boolean = False
-    Private _hideEditButtons As Boolean = True
-    Private _gfrpMaterials As New System.Collections.Generic.List(Of MaterialLibrary.Laminate)
-    Private _gfrpIndices As New System.Collections.Generic.List(Of Integer)
 
 
 #Region "load Controls"

@@ -172,6 +172,39 @@ Partial Module MathReport
 
         CurrentRow.arrange()
     End Sub
+    Public Sub renderMath(ByVal indx As Integer)
+        renderMath(indx, CurrentRow, RenderedImages)
+    End Sub
+    Public Sub renderMath(ByVal indx As Integer, ByRef row As HelixPile.mRow, ByRef images As List(Of Drawing.Image))
+        Dim g As Graphics = Graphics.FromImage(images(indx))
+        g.Clear(Color.White)
+        If VersionDemo Then
+            g.Clear(Color.LightCyan)
+        End If
+        g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
+        For a = 0 To row.Elements.Count - 1
+            Dim item As HelixPile.mFrac = row.Elements(a)
+            If item.root Then
+                g.DrawString(item._rootElement.meat, item._rootElement._font, Brushes.Black, item._rootElement.origin.X, item._rootElement.origin.Y)
+                g.FillRectangle(Brushes.Black, item.middle.X - 7, item.origin.Y - 1, item._width + 7, 2)
+            End If
+            For Each el As MathElement In item.num._elements
+                g.DrawString(el.meat, el._font, Brushes.Black, el.origin.X, el.origin.Y)
+            Next
+            If item.num.root Then
+                g.FillRectangle(Brushes.Black, item.num.rpoint.X, item.num.rpoint.Y, item.num._width - item.num.rcap, 1)
+            End If
+            If Not item.simple Then
+                For Each el As MathElement In item._denominator._elements
+                    g.DrawString(el.meat, el._font, Brushes.Black, el.origin.X, el.origin.Y)
+                Next
+                If item._denominator.root Then
+                    g.FillRectangle(Brushes.Black, item._denominator.rpoint.X, item._denominator.rpoint.Y, item._denominator._width - item._denominator.rcap, 1)
+                End If
+                g.FillRectangle(Brushes.Black, item.middle.X, item.middle.Y, item._width, 2)
+            End If
+        Next
+    End Sub
 
     Public Sub FlushMathImages()
         For Each MathImage As Image In RenderedImages

@@ -157,7 +157,7 @@ Public Module ReportExporter
 
         End Sub
 
-        Sub CreateXMLNodeDS(ByRef writer As System.Xml.XmlTextWriter, ByRef sections() As SummaryTableBuilder.DesignSection, ByRef batchName As String)
+        Friend Sub CreateXMLNodeDS(ByRef writer As System.Xml.XmlTextWriter, ByRef sections() As SummaryTableBuilder.DesignSection, ByRef batchName As String)
 
             Dim index As Integer
             ' batchName        batch name

@@ -7,24 +7,6 @@ Imports Microsoft.VisualBasic.ApplicationServices
 
 Partial Module SummaryTableBuilder
 
-    ''' <summary>
-    ''' Helper function for debugging purpose to write section data types to XML
-    ''' </summary>
-    Sub WriteDeckSectionsToXML(ByRef a As Xml.XmlWriter, ByRef b As List(Of DeckSection), ByRef nodeName As String)
-        a.WriteStartElement(nodeName)
-        a.WriteAttributeString("Name", nodeName)
-
-        Dim NumberOFsectionss As Integer = b.Count
-        a.WriteElementString("NumberOfSections", CStr(NumberOFsectionss))
-
-
-        Dim q As Integer = b.Count - 1
-        For j As Integer = 0 To q
-            b(j).WriteToXML(a)
-        Next
-        a.WriteEndElement()
-    End Sub
-
 
     Sub ReadDeckSectionsFromXML(ByRef a As Xml.XmlNode, ByRef b As List(Of DeckSection))
         b.Clear()
