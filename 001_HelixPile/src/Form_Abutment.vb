@@ -21,9 +21,9 @@ Friend Class Form_Abutment
 
         ' A sits at deck position 0 and B at the Lf of the last span; an empty span list throws
         ' here.
-        model.abutmentA.modifyStartingPosition(model.Deck.getxyFromLi(0))
+        model.StartAbutment.modifyStartingPosition(model.Deck.getxyFromLi(0))
 
-        model.abutmentB.modifyStartingPosition(model.Deck.getxyFromLi(model.Deck.spans(model.Deck.spans.Count - 1).Lf))
+        model.EndAbutment.modifyStartingPosition(model.Deck.getxyFromLi(model.Deck.spans(model.Deck.spans.Count - 1).Lf))
 
         Me.wizard = wizard
         If Me.wizard Then
@@ -38,11 +38,11 @@ Friend Class Form_Abutment
         If TypeOf sender.Columns(e.ColumnIndex) Is DataGridViewButtonColumn Then
             Dim abutmentEdit As Form_AbutmentEdit
             If e.RowIndex = 0 Then
-                abutmentEdit = New Form_AbutmentEdit(mainModelRef.abutmentA)
+                abutmentEdit = New Form_AbutmentEdit(mainModelRef.StartAbutment)
 
                 abutmentEdit.ShowDialog()
             ElseIf e.RowIndex = 1 Then
-                abutmentEdit = New Form_AbutmentEdit(mainModelRef.abutmentB)
+                abutmentEdit = New Form_AbutmentEdit(mainModelRef.EndAbutment)
                 abutmentEdit.ShowDialog()
             End If
         End If
@@ -51,14 +51,14 @@ Friend Class Form_Abutment
     Private Sub Ok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ok.Click
         If wizard Then
             ' Outside wizard mode, Ok and Previous Step only close the form.
-            mainModelRef.wizardStep += 1
+            mainModelRef.SolverMode += 1
         End If
         Me.Close()
     End Sub
 
     Private Sub PreviousStep_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PreviousStep.Click
         If wizard Then
-            mainModelRef.wizardStep -= 1
+            mainModelRef.SolverMode -= 1
         End If
         Me.Close()
     End Sub

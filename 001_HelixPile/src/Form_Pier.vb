@@ -37,14 +37,14 @@ Partial Friend Class Form_Pier
         If wizard Then
             ' The step counter moves only from these buttons; closing by the title bar leaves it
             ' as is.
-            mainModelRef.wizardStep += 1
+            mainModelRef.SolverMode += 1
         End If
         Me.Close()
     End Sub
 
     Private Sub PreviousStep_Click(sender As Object, e As EventArgs) Handles PreviousStep.Click
         If wizard Then
-            mainModelRef.wizardStep -= 1
+            mainModelRef.SolverMode -= 1
         End If
         Me.Close()
     End Sub

@@ -39,16 +39,16 @@ Friend Class Form_Span
 
     Private Sub Ok_Click(sender As Object, e As EventArgs) Handles Ok.Click
         If wizard Then
-            ' Only these buttons move wizardStep; closing by the title bar leaves the step
+            ' Only these buttons move SolverMode; closing by the title bar leaves the step
             ' unchanged.
-            mainModelRef.wizardStep = mainModelRef.wizardStep + 1
+            mainModelRef.SolverMode = mainModelRef.SolverMode + 1
         End If
         Me.Close()
     End Sub
 
     Private Sub PreviousStep_Click(sender As Object, e As EventArgs) Handles PreviousStep.Click
         If wizard Then
-            mainModelRef.wizardStep = mainModelRef.wizardStep - 1
+            mainModelRef.SolverMode = mainModelRef.SolverMode - 1
         End If
         Me.Close()
     End Sub
