@@ -16,7 +16,7 @@ Partial Module CodeTables
         Public Const ColumnTwoIndex As Integer = 2
         Public Const CuttingShoeOutsideFit As String = "Cutting Shoe - Outside Fit"
 
-        Public Function Return_DesignPileWeight(ByRef stg As Integer, ByRef bz As SummaryTableBuilder.DesignSection, ByRef LC As Integer, ByRef mh As FormulaFormatting.FractionBuilder, ByRef PilesWeight As Double, ByRef F_PileLP As SoilCodeDefaults.SoilCodeSet) As Double
+        Public Overloads Function Return_DesignPileWeight(ByRef stg As Integer, ByRef bz As SummaryTableBuilder.DesignSection, ByRef LC As Integer, ByRef mh As FormulaFormatting.FractionBuilder, ByRef PilesWeight As Double, ByRef F_PileLP As SoilCodeDefaults.SoilCodeSet) As Double
             Dim DesignPileWeight As Double = BasePileWeight
             Dim TopWeightUsed As Double = PilesWeight
             Dim BottomWeightUsed As Double = PilesWeight

@@ -220,7 +220,7 @@ Public Class pointLornetia
 
 End Class
 
-Public Class polygon
+Partial Public Class polygon
     ''' <summary>
     ''' list of the vertices of the polygon
     ''' </summary>

@@ -14,7 +14,6 @@ Partial Public Class FRM_Main
 
     Public WithEvents autosaveTimer As System.Windows.Forms.Timer
 
-    Private Property BoringBox As Elegant.Ui.ComboBox
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

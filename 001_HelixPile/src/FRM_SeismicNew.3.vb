@@ -1,9 +1,7 @@
 Partial Public Class FRM_SeismicNew
     Inherits System.Windows.Forms.Form
 
-    Dim GetValues As Boolean = False
 
-    Friend _flag4 As Boolean = True
 
     Friend Sub New(stageIndex As Integer, showValues As Boolean, fromTable As Boolean, ProjectCopy As SummaryTableBuilder.DesignSection)
         ' Этот вызов является обязательным для конструктора.

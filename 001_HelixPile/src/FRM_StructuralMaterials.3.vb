@@ -3,10 +3,6 @@ Partial Public Class FRM_StructuralMaterials
 
     'Required by the Windows Form Designer
 
-    Private _isLoaded As Boolean = NumericConstants.GetInt(1) <> 0
-    Private _hideEditButtons As Boolean = NumericConstants.GetInt(0) <> 0
-    Private _gfrpMaterials As List(Of MaterialLibrary.Laminate) = New List(Of MaterialLibrary.Laminate)
-    Private _gfrpIndices As List(Of Integer) = New List(Of Integer)
 
     Public Sub New(ByVal nMat As Integer, ByVal nPage1 As Integer, ByVal UseTableViewB As Boolean, ByVal OptRemoveTabs As Boolean)
         ' This call is required by the Windows Form Designer.

@@ -15,7 +15,7 @@ Partial Module FootingModule
         Public VerticalGroupMode As Integer = FirstPhase
 
 
-        Public TreatAsPileRaft As Boolean, RigidPerimeterConnection As Boolean = False
+        Public TreatAsPileRaft As Boolean
 
         Public Const PileRaftPileMethodLinear As Integer = 0, PileRaftPileMethodNonlinear As Integer = 1
 

@@ -8,7 +8,6 @@ Partial Module PileAnalysisModule3
 
         'PY Options
 
-        Public ExtraLoadValues As New List(Of Double)
 
         Public Sub New(ByRef U As ProjectInfoHelper.ProjectInfo2)
 

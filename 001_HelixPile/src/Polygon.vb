@@ -1,12 +1,12 @@
 Imports System.Drawing.Drawing2D
 
-Friend Class Polygon
+Partial Class Polygon
     Friend Nodes As List(Of sNodeCl) = New List(Of sNodeCl)()
     Friend area As Double
     Friend Centroid As sNodeCl = New sNodeCl()
     Friend IsValid As Boolean = True
     Public FillColor As Color
-    Public Style As SectionAnalysis.SliceResult
+    Friend Style As SectionAnalysis.SliceResult
 
     Public Sub New()
 

@@ -115,8 +115,8 @@ Friend Class ReinforcedConcreteSection2
         Return 0
     End Function
 
-    Public Overrides Function getElasticSection(ByVal sectionName, ByVal lambda, ByVal gammaA,
-                                                ByVal gammaE, ByVal gammaI, Optional ByVal includeSoil = False,
+    Public Overrides Function getElasticSection(ByVal sectionName As Object, ByVal lambda As Object, ByVal gammaA As Object,
+                                                ByVal gammaE As Object, ByVal gammaI As Object, Optional ByVal includeSoil As Object = False,
                                                 Optional ByRef FlangeFace As Object = 0, Optional ByRef Reduced As Object = 1)
         Dim sezF As New HelixPile.ElasticSection
         sezF.inputElastic(sectionName, lambda * getA(True),

@@ -1,7 +1,7 @@
 Public Module ReportExporter
     Public IsEnabled As Boolean
 
-    Public Class ResultTable
+    Friend Class ResultTable
         Public Title As String
         Public FileNames() As String
         Public TaskNames() As String

@@ -355,14 +355,14 @@ Partial Module Reports
 
                 If MyXML.MyRow Is Nothing Then Throw New Exception
 
-                ' mathXml is shared, so clearing it first keeps rows from an earlier call out of
+                ' MathSources is shared, so clearing it first keeps rows from an earlier call out of
                 ' this report.
-                MathReport.mathXml.Clear()
-                MyXML.AddToListOfString(MathReport.mathXml)
+                MathReport.MathSources.Clear()
+                MyXML.AddToListOfString(MathReport.MathSources)
 
                 Dim demImages As New System.Collections.Generic.List(Of Image)
 
-                MathReport.produceMathReport(MathReport.mathXml, demImages)
+                MathReport.produceMathReport(MathReport.MathSources, demImages)
 
                 For i = 0 To demImages.Count - 1
                     ' Each rendered image is placed at its own size.

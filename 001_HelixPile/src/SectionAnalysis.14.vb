@@ -1,6 +1,6 @@
 Partial Module SectionAnalysis
     Partial Public Class SectionState
-        Public Slice As classPolygonSlice, Slices As List(Of classPolygonSlice), Rebars() As RebarPoint, ShearRebars As List(Of SliceGroup), SecondaryRebars() As RebarPoint, Strains() As Double, Capacities() As Double, Depths() As Double, Eccentricities() As Double, Curvatures() As Double, Diameters() As Double, AxialArray() As Double,
+        Public Slice As classPolygonSlice, Rebars() As RebarPoint, SecondaryRebars() As RebarPoint, Strains() As Double, Capacities() As Double, Depths() As Double, Eccentricities() As Double, Curvatures() As Double, Diameters() As Double, AxialArray() As Double,
             BarMaterials() As SlabDesign.ConcreteCheckResults, Nodes() As sNodeCl, IsActive() As Boolean
         '----GFRP--------------
         Public Sub IterateStrainsGFRP(ByRef angle As Double, ByRef depthStart As Double, ByRef concrete As MaterialRoutines.Material, ByRef laminate As MaterialLibrary.Laminate, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByRef safetyFlag As Boolean, ByRef section As SectionModule.ConcreteSection, ByRef stressFactor As Double)

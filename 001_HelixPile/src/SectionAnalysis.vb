@@ -40,9 +40,6 @@ Partial Module SectionAnalysis
 
 
 
-        Public BarMaterials() As SlabDesign.ConcreteCheckResults
-        Public Nodes() As HelixPile.sNodeCl
-        Public IsActive() As Boolean
         Public PlasticPoint As New HelixPile.sNodeCl
         Public Area As Double
         Public Divisions As Integer = BinaryResources.GetInt(41)

@@ -189,7 +189,7 @@ Partial Module SectionModule
         Public HasFlangeLayer As Boolean
 
         Public UseSingleLayer As Boolean = False
-        Public UseFiberReinforcement As Boolean = False, fiberReinfPercent As Double = 0
+        Public UseFiberReinforcement As Boolean = False
         Public ElasticModulusSteel As Double = 0
         Public Sub New(ByRef SectionType As Integer)
             Name = "..."

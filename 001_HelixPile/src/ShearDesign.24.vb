@@ -2,17 +2,14 @@ Partial Friend Module ShearDesign
     Public Class ShearCalculator 'slab
         Public Geometry As Utilities2.Placeholder
         Public Depth As Double
-        Public IsEnabled As Boolean
         Public Depth2 As Double
         Public Section As Utilities2.Placeholder
         Public Const ModeDouble As Integer = 2
-        Public BarCount2 As Integer
         Public BarCount3 As Integer
         Public Const DefaultIndex As Integer = 0
         Public Const IndexThree As Integer = 3
         Public Const FourCode As Integer = 4
         Public Const HundredValue As Integer = 100
-        Public RoundingFormat As String
         Public BarSize As String
         Public Const IndexFifteen As Integer = 15
         Public Const IndexSixteen As Integer = 16
@@ -23,7 +20,6 @@ Partial Friend Module ShearDesign
         Public Const IndexTwentyOne As Integer = 21
         Public Const BetaFactor As Integer = 22
         Public BarSpacing As String
-        Public Notes As String
         Public DesignNote As String
         Public ElementLabel As String
         Public Const DefaultMode As Integer = 0

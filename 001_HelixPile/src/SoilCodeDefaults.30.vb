@@ -1,9 +1,6 @@
 Partial Module SoilCodeDefaults
 
-    Public Const FactorDdrag As Integer = 16 + 0
-    Public Const BaseColumnCount As Integer = 28 + 0
     Public Const CodeFifty As Integer = 34 + 16 + 0
-    Public Const FactorIndexBk As Integer = 40 + 16 + 3 + 0
 
     Public Sub GenerateUserSoilCodeCaseTableVertical(ByRef eTableData As String(,), ByRef so As List(Of SoilCodeSet), ByRef ooc As List(Of StageListHelpers.SoilCodeEntry), ByVal showCode As Boolean, ByVal showNail As Boolean, ByVal showFS As Boolean, ByVal showMSE As Boolean, ByVal showOverstress As Boolean)
 

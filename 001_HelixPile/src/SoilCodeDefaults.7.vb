@@ -8,7 +8,6 @@ Partial Module SoilCodeDefaults
 	Public Const BearingFactorCode As Integer = 11
 	Public Const ExcavateCaseCode As Integer = 15
 	Public Const CodeSeventeen As Integer = 17
-	Public Const CodeFifty As Integer = 50
 
 	'DEFAULT Values for CALTRANS 2012
 

@@ -3,7 +3,6 @@ Imports DeepExLink
 
 Partial Friend Module SoilSpringSetup
     Partial Public Class MseCalculator
-        Public Shared IsEnabled As Boolean
 
 #Region "Functions"
 

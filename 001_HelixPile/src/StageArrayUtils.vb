@@ -3,10 +3,6 @@ Partial Module StageArrayUtils
     Public Const One As Integer = Zero + 1
     Public Const Two As Integer = One + 1
     Public Const Nil As Integer = 0
-    Public Const Unit As Integer = Nil + 1
-    Public Const ModeTwo As Integer = Unit + 1
-    Public Const LastIndex As Integer = ModeTwo + 1
-    Public Const ModeFour As Integer = LastIndex + 1
     ''' <summary>
     ''' Appends a stage to the list and fills it from the stage before it. stageIndex must address
     ''' the appended entry, and previousIndex must be an existing stage. Otherwise the indexing

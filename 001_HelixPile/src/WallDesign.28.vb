@@ -142,7 +142,7 @@ Partial Module WallDesign
         Public Permeability As Double = 1 'feet/hr.
         Public FEM3DMODE As Integer
 
-        Public Shadows Const BaseTypeCode As Integer = 0, FemModeFixed As Integer = 1, ExtendedTypeCode As Integer = 2
+        Public Shadows Const FemModeFixed As Integer = 1, ExtendedTypeCode As Integer = 2
 
         Public USERPLATE As New UserPlate
         Public FEM3D_RATIOI2 As Double = Math.Round(60, 1)

@@ -1,6 +1,6 @@
 Imports System.Math
 Imports System.Xml
-Partial Public Module WallDesign
+Partial Module WallDesign
 
     Partial Public Class Wall
         Public Shared Sub PerformGFRPconsistencyChecks(ByRef WW() As Wall)

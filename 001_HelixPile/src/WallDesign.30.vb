@@ -1,6 +1,5 @@
 Partial Module WallDesign
     Partial Public Class Wall
-        Public Const ExtendedTypeCode As Integer = 2 'ConcretePile
 
         Public Shared Sub ReadArrayFromXML(ByRef Node As Xml.XmlNode, ByRef Walls() As Wall)
             Walls = Nothing

@@ -1,7 +1,7 @@
 Imports System.Xml
 Imports DeepExLink
 
-Public Module XmlStore
+Module XmlStore
 
     Private xmlDoc As New XmlDocument
     Private root As XmlElement

@@ -158,7 +158,7 @@ Public Class siltReese
 
     End Sub
     'Deep
-    Overrides Sub MaterialRecorderDeepFEM(ByRef Pfem() As Object, ByRef Ufem() As Object, materialId, ByRef zz, D, L, theta, Optional Pmult = 1, Optional Umult = 1)
+    Overrides Sub MaterialRecorderDeepFEM(ByRef Pfem() As Object, ByRef Ufem() As Object, materialId As Object, ByRef zz As Object, D As Object, L As Object, theta As Object, Optional Pmult As Object = 1, Optional Umult As Object = 1)
         Dim u As Single = zz - SurfaceDepth
         Dim z As Single = StartDepth - SurfaceDepth
         u += GeostaticZ
