@@ -3,56 +3,20 @@ Partial Class FRM_StructuralMaterials
 
     Friend WithEvents MainTabs As System.Windows.Forms.TabControl
     Friend WithEvents ConcreteTab As System.Windows.Forms.TabPage
-    Friend WithEvents _actionButton As System.Windows.Forms.Button
-    Friend WithEvents _materialLabel As System.Windows.Forms.Label
-    Friend WithEvents _importSteelButton As System.Windows.Forms.Button
     Friend WithEvents StandardComboBox As System.Windows.Forms.ComboBox
-    Friend WithEvents _materialTypeLabel As System.Windows.Forms.Label
     Friend WithEvents MaterialComboBox As System.Windows.Forms.ComboBox
     Friend WithEvents SectionGrid As System.Windows.Forms.DataGridView
-    Friend WithEvents _materialNameColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents _materialValueColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents _materialUnitColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents _materialNoteColumn As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents SteelGrid As System.Windows.Forms.DataGridView
-    Friend WithEvents _sectionNameColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents _sectionDepthColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents _sectionWidthColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents _sectionThicknessColumn As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents SteelList As System.Windows.Forms.ListBox
     Friend WithEvents ConcreteUnitLabel As System.Windows.Forms.Label
-    Friend WithEvents _nameTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents _steelEntryTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents _steelLabel1 As System.Windows.Forms.Label
-    Friend WithEvents _steelLabel2 As System.Windows.Forms.Label
-    Friend WithEvents _noteLabel As System.Windows.Forms.Label
     Friend WithEvents FutValueBox As System.Windows.Forms.TextBox
     Friend WithEvents FtValueBox As System.Windows.Forms.TextBox
     Friend WithEvents ConcreteDensityLabel As System.Windows.Forms.Label
-    Friend WithEvents _materialPictureBox As System.Windows.Forms.PictureBox
-    Friend WithEvents _densityLabel As System.Windows.Forms.Label
     Friend WithEvents ConcreteCodeLabel As System.Windows.Forms.Label
-    Friend WithEvents _densityTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents _steelDensityLabel As System.Windows.Forms.Label
     Friend WithEvents SteelTab As System.Windows.Forms.TabPage
-    Friend WithEvents _addConcreteButton As System.Windows.Forms.Button
-    Friend WithEvents _concreteLabel1 As System.Windows.Forms.Label
-    Friend WithEvents _importConcreteButton As System.Windows.Forms.Button
     Friend WithEvents ConcreteStandardBox As System.Windows.Forms.ComboBox
-    Friend WithEvents _concreteStandardLabel As System.Windows.Forms.Label
     Friend WithEvents ConcreteGradeBox As System.Windows.Forms.ComboBox
-    Friend WithEvents _concretePictureBox As System.Windows.Forms.PictureBox
     Friend WithEvents ConcreteGrid As System.Windows.Forms.DataGridView
-    Friend WithEvents _concreteGridColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents _codeColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents _concreteGridColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents _concreteGridColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents _concreteGridColumn5 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents ConcreteList As System.Windows.Forms.ListBox
-    Friend WithEvents _areaLabel As System.Windows.Forms.Label
-    Friend WithEvents _concreteLabel2 As System.Windows.Forms.Label
     Friend WithEvents _elasticityBox As System.Windows.Forms.TextBox
-    Friend WithEvents _concreteEntryLabel As System.Windows.Forms.Label
-    Friend WithEvents _concreteStrengthTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents _concreteStrengthLabel As System.Windows.Forms.Label
 End Class
