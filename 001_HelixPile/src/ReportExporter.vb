@@ -1,7 +1,7 @@
 Public Module ReportExporter
     Public IsEnabled As Boolean
 
-    Public Class ResultTable
+    Friend Class ResultTable
         Public Title As String
         Public FileNames() As String
         Public TaskNames() As String
@@ -157,7 +157,7 @@ Public Module ReportExporter
 
         End Sub
 
-        Friend Sub CreateXMLNodeDS(ByRef writer As System.Xml.XmlTextWriter, ByRef sections() As SummaryTableBuilder.DesignSection, ByRef batchName As String)
+        Sub CreateXMLNodeDS(ByRef writer As System.Xml.XmlTextWriter, ByRef sections() As SummaryTableBuilder.DesignSection, ByRef batchName As String)
 
             Dim index As Integer
             ' batchName        batch name

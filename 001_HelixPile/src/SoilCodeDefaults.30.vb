@@ -1,5 +1,6 @@
 Partial Module SoilCodeDefaults
 
+    Public Const CodeFifty As Integer = 34 + 16 + 0
 
     Public Sub GenerateUserSoilCodeCaseTableVertical(ByRef eTableData As String(,), ByRef so As List(Of SoilCodeSet), ByRef ooc As List(Of StageListHelpers.SoilCodeEntry), ByVal showCode As Boolean, ByVal showNail As Boolean, ByVal showFS As Boolean, ByVal showMSE As Boolean, ByVal showOverstress As Boolean)
 
