@@ -4,7 +4,6 @@ Partial Module SectionModule
         'must be consistent with those defined in clsMaterialSectionManager.mgr_sections
         'any changes here must be synchronized there
 
-        Public Const ClearanceTypeFixed As Integer = 0
 
         '----------------
         ' I section properties
@@ -17,14 +16,9 @@ Partial Module SectionModule
         '-------------------------------------
 
         'define parameters to be used for axial forces
-        Public Const LengthDecimals As Integer = 2
-        Public Const AreaDecimals As Integer = 3
-        Public Const StressDecimals As Integer = 7
-        Public Const InertiaDecimals As Integer = 8
         'define parects position
-        Public Const FirstLayer As Integer = 1, ModeTwo As Integer = 2
 
-        Public Sub ModifyUnits(ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             ElasticModulus *= U.E
             MomentOfInertiaX *= U.SecondMoment
             InertiaY *= U.SecondMoment
@@ -102,7 +96,7 @@ Partial Module SectionModule
             Prestress.ModifyUnits(U, DoRound)
         End Sub
 
-        Public Sub ModifyUnits_ReinforcementSet(ByRef RS As RebarGroup, ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits_ReinforcementSet(ByRef RS As RebarGroup, ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             SlabDesign.ModifyUnits_Rebar(RS.Bar, U, DoRound)
             RS.SteelArea *= U.CrossSectionArea
             RS.CentreCoord *= U.D
@@ -114,7 +108,7 @@ Partial Module SectionModule
             End If
 
         End Sub
-        Public Sub ModifyUnits_ReinforcementSet(ByRef RS As RebarGroup(), ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits_ReinforcementSet(ByRef RS As RebarGroup(), ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             If RS Is Nothing Then Exit Sub
             Dim j As Integer
             For j = 0 To RS.GetUpperBound(0)
@@ -122,7 +116,7 @@ Partial Module SectionModule
             Next
         End Sub
 
-        Public Sub ModifyUnits_SteelPositioned(ByRef Beam As PositionedSteelBeam, ByRef U As UnitConversion, ByRef DoRound As Boolean)
+        Public Sub ModifyUnits_SteelPositioned(ByRef Beam As PositionedSteelBeam, ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
             Beam.CentroidX *= U.D
             Beam.CentroidY *= U.D
             If DoRound Then

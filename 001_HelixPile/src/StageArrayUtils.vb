@@ -3,10 +3,6 @@ Partial Module StageArrayUtils
     Public Const One As Integer = Zero + 1
     Public Const Two As Integer = One + 1
     Public Const Nil As Integer = 0
-    Public Const Unit As Integer = Nil + 1
-    Public Const ModeTwo As Integer = Unit + 1
-    Public Const LastIndex As Integer = ModeTwo + 1
-    Public Const ModeFour As Integer = LastIndex + 1
     ''' <summary>
     ''' Appends a stage to the list and fills it from the stage before it. stageIndex must address
     ''' the appended entry, and previousIndex must be an existing stage. Otherwise the indexing
@@ -59,7 +55,7 @@ Partial Module StageArrayUtils
     ''' An empty support list is left untouched. For each support, every per-stage array is grown so
     ''' that stageIndex becomes a valid index.
     ''' </summary>
-    Public Sub AddStageForSupports(ByRef supports As List(Of Support), ByVal stageIndex As Integer)
+    Public Sub AddStageForSupports(ByRef supports As List(Of SoilReinforcement.Support), ByVal stageIndex As Integer)
         If supports.Count <> 0 Then
             Dim previousIndex As Integer = stageIndex - BinaryResources.GetInt(0)
             Dim lastSupport As Integer = supports.Count - BinaryResources.GetInt(0)
@@ -132,7 +128,7 @@ Partial Module StageArrayUtils
     ''' <summary>
     ''' An empty surcharge list is left untouched.
     ''' </summary>
-    Public Sub AddStageForSurcharges(ByRef surcharges As List(Of Surcharge), ByVal stageIndex As Integer)
+    Public Sub AddStageForSurcharges(ByRef surcharges As List(Of SurchargeCalculations.Surcharge), ByVal stageIndex As Integer)
         If surcharges.Count <> 0 Then
             Dim lastSurcharge As Integer = surcharges.Count - BinaryResources.GetInt(0)
             Dim j As Integer
@@ -143,7 +139,7 @@ Partial Module StageArrayUtils
             Next j
         End If
     End Sub
-    Public Sub AddStageForLineLoads(ByRef lineLoads As List(Of LineLoad), ByVal stageIndex As Integer)
+    Public Sub AddStageForLineLoads(ByRef lineLoads As List(Of LineLoads.LineLoad), ByVal stageIndex As Integer)
         Dim load As LineLoad
         Dim previousIndex As Integer
         ' A Nothing list is skipped. An empty list runs the loop zero times.
