@@ -174,7 +174,10 @@ Partial Module MathReport
     End Sub
 
     Public Sub renderMath(ByVal indx As Integer)
-        Dim g As Graphics = Graphics.FromImage(RenderedImages(indx))
+        renderMath(indx, CurrentRow, RenderedImages)
+    End Sub
+    Public Sub renderMath(ByVal indx As Integer, ByRef MyMathRow As HelixPile.mRow, ByRef MyMathImg As List(Of Drawing.Image))
+        Dim g As Graphics = Graphics.FromImage(MyMathImg(indx))
         g.Clear(Color.White)
         ' Demo builds repaint the white background in light cyan.
         If VersionDemo Then
@@ -183,8 +186,8 @@ Partial Module MathReport
         ' tou is late bound, so meat, _font and origin are resolved at run time. This needs Option
         ' Strict Off.
         g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
-        For a = 0 To CurrentRow.Elements.Count - 1
-            Dim item As HelixPile.mFrac = CurrentRow.Elements(a)
+        For a = 0 To MyMathRow.Elements.Count - 1
+            Dim item As HelixPile.mFrac = MyMathRow.Elements(a)
             If item.root Then
                 g.DrawString(item._rootElement.meat, item._rootElement._font, Brushes.Black, item._rootElement.origin.X, item._rootElement.origin.Y)
                 ' The root sign is a glyph. Its 2-pixel overbar starts 7 pixels left of the
@@ -208,37 +211,6 @@ Partial Module MathReport
                 End If
                 ' The 2-pixel fraction bar is drawn only for non-simple terms, together with the
                 ' denominator.
-                g.FillRectangle(Brushes.Black, item.middle.X, item.middle.Y, item._width, 2)
-            End If
-        Next
-    End Sub
-    Public Sub renderMath(ByVal indx As Integer, ByRef MyMathRow As HelixPile.mRow, ByRef MyMathImg As List(Of Drawing.Image))
-        Dim g As Graphics = Graphics.FromImage(MyMathImg(indx))
-        g.Clear(Color.White)
-        If VersionDemo Then
-            g.Clear(Color.LightCyan)
-        End If
-        g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
-        For a = 0 To MyMathRow.Elements.Count - 1
-            Dim item As HelixPile.mFrac = MyMathRow.Elements(a)
-            If item.root Then
-                g.DrawString(item._rootElement.meat, item._rootElement._font, Brushes.Black, item._rootElement.origin.X, item._rootElement.origin.Y)
-                g.FillRectangle(Brushes.Black, item.middle.X - 7, item.origin.Y - 1, item._width + 7, 2)
-            End If
-            For Each tou As Object In item.num._elements
-                g.DrawString(tou.meat, tou._font, Brushes.Black, tou.origin.X, tou.origin.Y)
-            Next
-            If item.num.root Then
-                g.FillRectangle(Brushes.Black, item.num.rpoint.X, item.num.rpoint.Y, item.num._width - item.num.rcap, 1)
-            End If
-            If Not item.simple Then
-                For Each tou As Object In item._denominator._elements
-                    g.DrawString(tou.meat, tou._font, Brushes.Black, tou.origin.X, tou.origin.Y)
-                Next
-                If item._denominator.root Then
-                    g.FillRectangle(Brushes.Black, item._denominator.rpoint.X, item._denominator.rpoint.Y, item._denominator._width - item._denominator.rcap, 1)
-
-                End If
                 g.FillRectangle(Brushes.Black, item.middle.X, item.middle.Y, item._width, 2)
             End If
         Next
