@@ -1,6 +1,8 @@
 Module FileUtilities
     Public DefaultLog As New LogFile()
     Public NumberedLog As New LogFile(BinaryResources.GetInt(332))
+    ' Sub-folder of the documents folder that the application log (applog.txt) always lies in.
+    Public subProjectAllwayInFolder As String = "\"
 
     Public Class LogFile
         Public FileNumber As Integer

@@ -613,7 +613,7 @@ Module ProjectInfoHelper
 
             Do Until EOF(45)
                 mLine = LineInput(45)
-                sLine &= mLine & vbTab
+                sLine &= mLine & vbCr
             Loop
 
             FileClose(45)
