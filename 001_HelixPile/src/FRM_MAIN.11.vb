@@ -137,7 +137,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub BTN_Stage_Add_Click(a As System.Object, b As System.EventArgs) Handles jps.Click
+    Private Sub BTN_Stage_Add_Click(a As System.Object, b As System.EventArgs) Handles StageAddButton.Click
         Dim Sn, Sq As String
         Dim x As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - BinaryResources.GetInt(0) + BinaryResources.GetInt(0)
         Dim m As Integer = UnitConversions.SelectedLoadCase
@@ -168,7 +168,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub BTN_Stage_Delete_Click(a As Object, b As EventArgs) Handles jpt.Click
+    Private Sub BTN_Stage_Delete_Click(a As Object, b As EventArgs) Handles StageDeleteButton.Click
         Beep()
         Dim f, Sq As String
         Dim DSchildIndex As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
@@ -223,7 +223,7 @@ Partial Public Class FRM_Main
 
 
 
-    Private Sub BTN_Stage_Insert_Click(a As Object, b As EventArgs) Handles jpu.Click
+    Private Sub BTN_Stage_Insert_Click(a As Object, b As EventArgs) Handles StageInsertButton.Click
 
 
         Dim Sn, Sq As String
@@ -279,7 +279,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub BTN_Stage_Copy_Click(a As Object, b As EventArgs) Handles jpv.Click
+    Private Sub BTN_Stage_Copy_Click(a As Object, b As EventArgs) Handles StageCopyButton.Click
         UnitConversions.ActiveSoilIndex = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
     End Sub

@@ -17,12 +17,12 @@ Partial Public Class FRM_Main
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub TOG_RES_Xaxis_Click(sender As Object, e As EventArgs) Handles tog_ResXaxis.Click, togResYaxis.Click, TOG_RES_XDirecton.Click
+    Private Sub TOG_RES_Xaxis_Click(sender As Object, e As EventArgs) Handles ResXAxisToggle.Click, XAxisToggle.Click, XAxisToggle2.Click
         LateralPileDrawing.DrawingSettings.BaseUnitIndex = sender.Pressed
         refreshViews()
     End Sub
 
-    Private Sub BTN_DS_PLAN_Click(sender As Object, e As EventArgs) Handles btn_PLANFromSEC.Click, btn_addPlanTab.Click
+    Private Sub BTN_DS_PLAN_Click(sender As Object, e As EventArgs) Handles DsPlanButton.Click, PlanButton.Click
         Dim MyTabPage As TabPage
         Try
             For Each atab As TabPage In DesignSectionTabs.TabPages
@@ -163,7 +163,7 @@ Partial Public Class FRM_Main
         End If
         refreshViews()
     End Sub
-    Private Sub BTN_PileCap3D_Click(sender As Object, e As EventArgs) Handles btn_capDesign3Dview.Click
+    Private Sub BTN_PileCap3D_Click(sender As Object, e As EventArgs) Handles PileCap3DButton.Click
         Add3DtabOrFocus()
     End Sub
 
@@ -193,10 +193,10 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
-    Private Sub TOG_ADD_PILE_Click(sender As Object, e As EventArgs) Handles btn_addpile.Click
+    Private Sub TOG_ADD_PILE_Click(sender As Object, e As EventArgs) Handles AddPileToggle.Click
         DeepCommandManager.PushButton(btn_addpile.Tag, sender.Pressed)
     End Sub
-    Private Sub TOG_PILECAP_DRAW_Click(sender As Object, e As EventArgs) Handles btn_addCap.Click
+    Private Sub TOG_PILECAP_DRAW_Click(sender As Object, e As EventArgs) Handles PileCapDrawToggle.Click
         DeepCommandManager.PushButton(btn_addCap.Tag, sender.Pressed)
     End Sub
     Private Sub CHK_UsePileAnalysisProfiles_Click(sender As Object, e As EventArgs) Handles UsePileAnalysisProfilesCheck.Click

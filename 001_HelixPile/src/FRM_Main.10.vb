@@ -123,7 +123,7 @@ Partial Public Class FRM_Main
         End If
     End Sub
 
-    Private Sub BTN_CloseProgram_Click(a As Object, b As EventArgs) Handles BTN_CloseProgram.Click
+    Private Sub BTN_CloseProgram_Click(a As Object, b As EventArgs) Handles CloseProgramButton.Click
         MyBase.Dispose()
     End Sub
 
@@ -236,7 +236,7 @@ Partial Public Class FRM_Main
         End If
     End Sub
 
-    Private Sub BTN_WhatIsNew_Click(a As Object, b As EventArgs) Handles BTN_WhatIsNew.Click
+    Private Sub BTN_WhatIsNew_Click(a As Object, b As EventArgs) Handles WhatIsNewButton.Click
         Dim pth As String
         Dim myFile As String = Nothing
         Try
@@ -254,7 +254,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub BTN_OpenHelpManual_Click(a As Object, b As EventArgs) Handles BTN_OpenHelpManual.Click
+    Private Sub BTN_OpenHelpManual_Click(a As Object, b As EventArgs) Handles OpenHelpManualButton.Click
         Dim pth As String = UnitConversions.ProjectFolder + TextDecoder.Decode("", 63466)
         If UnitConversions.StageCount = BinaryResources.GetInt(0) Then
             pth = pth + TextDecoder.Decode("", 63102)
@@ -269,7 +269,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub BTN_OpenTheoryMan_Click(a As Object, b As EventArgs) Handles BTN_OpenTheoryMan.Click
+    Private Sub BTN_OpenTheoryMan_Click(a As Object, b As EventArgs) Handles OpenTheoryManButton.Click
         Dim si As ProcessStartInfo = New ProcessStartInfo
         si.FileName = TextDecoder.Decode("", 58274)
         si.UseShellExecute = BinaryResources.GetInt(0)

@@ -32,7 +32,7 @@ Partial Public Class FRM_Main
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub BTN_Stage_Paste_Click(sender As Object, e As EventArgs) Handles jpw.Click
+    Private Sub BTN_Stage_Paste_Click(sender As Object, e As EventArgs) Handles StagePasteButton.Click
 
         If UnitConversions.ActiveSoilIndex <= Project3D.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - 1 Then
             Dim ANSW2 As Integer
@@ -387,7 +387,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub btnBorings_Click(ByVal a As Object, ByVal b As EventArgs) Handles jjb.Click
+    Private Sub btnBorings_Click(ByVal a As Object, ByVal b As EventArgs) Handles BoringsButton.Click
 
         Dim myNewLayerEditForm = New LayerData(Project3D.DesignSections(UnitConversions.SelectedLoadCase).BoringIndex, UnitConversions.SelectedLoadCase, False, False)
         Dim BOR_ind As Integer

@@ -148,13 +148,13 @@ Partial Public Class FRM_Main
         UnitConversions.ShowHingeSymbols = ShowAllFactorsToggle.Pressed
         refreshViews()
     End Sub
-    Private Sub ToolBarButton45N_Click(a As Object, b As EventArgs) Handles ToolBarButton45N.Click
+    Private Sub ToolBarButton45N_Click(a As Object, b As EventArgs) Handles ToolBarButton45.Click
         'Z+
         Dim m1 As Double = BinaryResources.GetDouble(102)
         SummaryTableBuilder.Zoom_InOut(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Geometry, BinaryResources.GetDouble(9) / m1, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase))
         refreshViews()
     End Sub
-    Private Sub ToolBarButton46N_Click(a As Object, b As EventArgs) Handles ToolBarButton46N.Click
+    Private Sub ToolBarButton46N_Click(a As Object, b As EventArgs) Handles ToolBarButton46.Click
         'Z-
         Dim m1 As Double = BinaryResources.GetDouble(102)
         SummaryTableBuilder.Zoom_InOut(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Geometry, m1, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase))
@@ -177,7 +177,7 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
-    Private Sub ToolBarButton48N_Click(a As Object, b As EventArgs) Handles ToolBarButton48N.Click
+    Private Sub ToolBarButton48N_Click(a As Object, b As EventArgs) Handles ToolBarButton48.Click
         CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Geometry.Left = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.Left
         CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Geometry.Right = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.Right
         CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Geometry.Top = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).ProjectInfo.Top
@@ -197,7 +197,7 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
-    Private Sub BTN_AnalysisSettings_Click(a As Object, b As EventArgs) Handles BTN_AnalysisSettings.Click
+    Private Sub BTN_AnalysisSettings_Click(a As Object, b As EventArgs) Handles AnalysisSettingsButton.Click
 
         Dim sti As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
         Dim frm As New FRM_HelicalAnalysisSettings(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Stages(sti).GeneralInfo, UnitConversions.SelectedLoadCase, sti)
@@ -230,7 +230,7 @@ Partial Public Class FRM_Main
         Text = Tag.ToString + AL
         SaveProjectDialog.Dispose()
     End Sub
-    Private Sub BTN_Save_Click(a As Object, b As EventArgs) Handles BTN_Save.Click
+    Private Sub BTN_Save_Click(a As Object, b As EventArgs) Handles SaveButton.Click
         If SummaryTableBuilder.ProjectFilePath = "" Then
             SaveProjectDialog.AddExtension = True
             SaveProjectDialog.Filter = "HelixPile (*.xml)|*.xml"
@@ -243,7 +243,7 @@ Partial Public Class FRM_Main
         End If
     End Sub
 
-    Private Sub BTN_SaveAs_Click(a As Object, b As EventArgs) Handles BTN_SaveAs.Click
+    Private Sub BTN_SaveAs_Click(a As Object, b As EventArgs) Handles SaveAsButton.Click
         SaveProjectDialog.AddExtension = True
         SaveProjectDialog.Filter = "HelixPile (*.xml)|*.xml"
         If UnitConversions.ShowWarnings Then
@@ -252,7 +252,7 @@ Partial Public Class FRM_Main
         SaveProjectDialog.ShowDialog()
     End Sub
 
-    Private Sub BTN_Open_Click(a As Object, b As EventArgs) Handles BTN_Open.Click
+    Private Sub BTN_Open_Click(a As Object, b As EventArgs) Handles OpenButton.Click
         OpenProjectDialog.Filter = "HelixPile (*.xml)|*.xml"
         If UnitConversions.ShowWarnings Then
             OpenProjectDialog.Filter = "IBOIL (*.xml)|*.xml"
@@ -270,7 +270,7 @@ Partial Public Class FRM_Main
         tabFormHashPlan.Clear()
         tabFormHash3D.Clear()
     End Sub
-    Private Sub ButtonNew_Click(a As Object, b As EventArgs) Handles BTN_New.Click
+    Private Sub ButtonNew_Click(a As Object, b As EventArgs) Handles NewButton.Click
         'give a warning!
         NewProject()
     End Sub

@@ -40,7 +40,7 @@ Imports ProjWPF
 Partial Public Class FRM_Main
     Inherits System.Windows.Forms.Form
 
-    Private Sub btnDesignSectionInfo_Click(sender As Object, e As EventArgs) Handles btnDesignSectionInfo.Click
+    Private Sub btnDesignSectionInfo_Click(sender As Object, e As EventArgs) Handles DesignSectionInfoButton.Click
 
         Dim Site As String = Project3D.DesignSections(SelectedLoadCase).Name
 
@@ -373,7 +373,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub RBTN_Results_STR_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ResultsStrToggle.Click
+    Private Sub RBTN_Results_STR_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ResultsStrButton.Click
 
         Dim vDesignSection = SelectedLoadCase
         Dim vSubStage As Integer
@@ -451,7 +451,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub RBTN_ReportOptions_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ReportOptionsButton.ButtonClick
+    Private Sub RBTN_ReportOptions_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ReportOptionsSplitButton.ButtonClick
         If DataFileFound Then
             MsgBox(RenveVo.TypeDescriptor.regHelixPileReportBuilder, vbOKOnly, RenveVo.TypeDescriptor.regHelixPileReportBuilderTitle)
         Else

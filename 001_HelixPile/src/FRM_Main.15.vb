@@ -356,7 +356,7 @@ Partial Public Class FRM_Main
 #Region " BUTTON CONTROLS "
 
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VERSIONTEXT.Click, HELPBUTTON.Click
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExtraActionButton.Click, SpareButton.Click
         Dim ss As Integer
         Try
             ss = sender.Name

@@ -3,7 +3,7 @@ Partial Public Class FRM_Main
 
 #Region "section load views"
 
-    Private Sub RBTN_ShowSummary_CLick(sender As Object, e As EventArgs) Handles joy.Click, joz.Click
+    Private Sub RBTN_ShowSummary_CLick(sender As Object, e As EventArgs) Handles ShowSummaryButton.Click, ShowSummaryAltButton.Click
         Dim hg As String
         Dim msgstr As String
 
@@ -207,7 +207,7 @@ RefreshOnly:
 
 #Region "Edit section Name"
 
-    Private Sub MNU_Sections_Edit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles jgx.Click, jjn.Click
+    Private Sub MNU_Sections_Edit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditSectionsButton.Click, EditSectionsMenuItem.Click
         Dim name As String = Project3D.DesignSections(SelectedLoadCase).Name
 
         Me.editSectionName(SelectedLoadCase)
@@ -259,7 +259,7 @@ RefreshOnly:
 #End Region
 
 #Region "Add new section"
-    Private Sub btnDesignSectionAdd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles jgy.Click, AddSectionButton.Click
+    Private Sub btnDesignSectionAdd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AddDesignSectionMenuItem.Click, AddSectionButton.Click
         Me.addNewDesignSection(-1)
         Me.AddNewViewForDS(Project3D.DesignSections.GetUpperBound(0))
 
@@ -346,7 +346,7 @@ RefreshOnly:
 
 #End Region
 
-    Private Sub MNU_Section_AddAsNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles jgz.Click
+    Private Sub MNU_Section_AddAsNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddAsNewSectionMenuItem.Click
         Dim ik As Integer = Math.Max(SelectedLoadCase, 0)
         addNewDesignSection(ik)
         Me.AddNewViewForDS(Project3D.DesignSections.GetUpperBound(0))

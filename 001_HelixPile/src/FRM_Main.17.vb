@@ -136,7 +136,7 @@ Partial Public Class FRM_Main
 
 
 #Region "Delete Design Secions From the menus"
-    Private Sub MNU_Section_DEL_Click(ByVal a As System.Object, ByVal b As System.EventArgs) Handles MNU_Section_DEL.Click
+    Private Sub MNU_Section_DEL_Click(ByVal a As System.Object, ByVal b As System.EventArgs) Handles DeleteSectionMenuItem.Click
         deleteDesignSection()
         updateSectionListImages()
     End Sub
@@ -144,7 +144,7 @@ Partial Public Class FRM_Main
 #End Region
 #Region "Section Views from the Menu Item"
 
-    Private Sub MNU_Section_VIEW_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles MNU_Section_VIEW.Click, DesignSectionList.DoubleClick, BTN_Section_VIEW.Click
+    Private Sub MNU_Section_VIEW_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ViewSectionMenuItem.Click, DesignSectionList.DoubleClick, ViewSectionButton.Click
         'Check if this section is already open
         If UnitConversions.SelectedLoadCase < 0 Then Exit Sub
         Try
@@ -170,7 +170,7 @@ Partial Public Class FRM_Main
 #Region "Buttons for View, ADD, DEL open Form"
 
 
-    Private Sub BTN_SPT_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles BTN_SPT.ButtonClick
+    Private Sub BTN_SPT_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SptSplitButton.ButtonClick
         If (New FRM_SPT(UnitConversions.SelectedLoadCase, 0).GetValues) Then
             SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections)
         End If
@@ -178,7 +178,7 @@ Partial Public Class FRM_Main
         refreshViews()
     End Sub
 
-    Private Sub BTN_SPT_Clone_DS_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles BTN_SPT_Clone_DS.Click
+    Private Sub BTN_SPT_Clone_DS_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles CloneDsSptButton.Click
         Dim ubound As Integer = CountryLookup.DesignSections.GetUpperBound(0)
         Dim NSPT As Integer = -1
         If CountryLookup.Project3D.SPTlist Is Nothing Then Exit Sub
@@ -271,7 +271,7 @@ Partial Public Class FRM_Main
 
 #End Region
 #Region "Ribbon Analysis Button Click Events"
-    Private Sub Button1_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles BTN_SPT_ANALYSIS.Click
+    Private Sub Button1_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DefaultActionButton.Click
         Dim frmBearingTestResultFrom As FRM_SPT_BearingAnalysisOptions
         frmBearingTestResultFrom = New FRM_SPT_BearingAnalysisOptions
         If frmBearingTestResultFrom.GetValues Then
@@ -280,7 +280,7 @@ Partial Public Class FRM_Main
     End Sub
 #End Region
 #Region "Load Test Data Form and View Selector"
-    Private Sub BTN_LoadTests_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles BTN_LoadTests.Click
+    Private Sub BTN_LoadTests_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LoadTestsButton.Click
         'Buttons for Load Tests Form
         Dim MyFrm As FRM_LoadTest
         Dim MyLoadTestIndex As Integer = LoadTestComboBox.SelectedIndex - 1
@@ -373,7 +373,7 @@ Partial Public Class FRM_Main
 #End Region
 #Region "Tab Control Change to CLOSED"
 
-    Private Sub ToolStripMenuItem1_Click_1(ByVal a As Object, ByVal b As System.EventArgs) Handles CLOSE_TAB_CONTROL.Click
+    Private Sub ToolStripMenuItem1_Click_1(ByVal a As Object, ByVal b As System.EventArgs) Handles ActionMenuItem.Click
         Try
             If DesignSectionTabs.TabPages.Count > 1 Then
                 Dim tt As TabPage = DesignSectionTabs.SelectedTab

@@ -56,7 +56,7 @@ Partial Public Class FRM_Main
         refreshViews()
     End Sub
 
-    Private Sub BTN_DistrurbFactors2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_ApplyDisturb2.ButtonClick, BTN_DistrurbFactors2.Click
+    Private Sub BTN_DistrurbFactors2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DistrurbFactors2SplitButton.ButtonClick, DisturbanceFactorsButton.Click
         Dim P As New FRM_PlateDistrurbanceEffectsvb
         If P.GetVals Then SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections())
     End Sub

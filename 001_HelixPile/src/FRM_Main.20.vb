@@ -329,7 +329,7 @@ Partial Public Class FRM_Main
 
         End Try
     End Sub
-    Private Sub BTN_EditPile_Click(a As Object, b As System.EventArgs) Handles BTN_EditPile.Click
+    Private Sub BTN_EditPile_Click(a As Object, b As System.EventArgs) Handles EditPileButton.Click
         Dim mydS = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
         Dim mystage = Project3D.DesignSections(SelectedLoadCase).CurrentStage
 
@@ -480,7 +480,7 @@ Partial Public Class FRM_Main
 
         Me.Invalidate()
     End Sub
-    Private Sub BTN_PY_Criteria_Click(a As Object, b As System.EventArgs) Handles BTN_PY_Criteria.Click
+    Private Sub BTN_PY_Criteria_Click(a As Object, b As System.EventArgs) Handles PyCriteriaButton.Click
 
         Dim bb As New FRM_PileCriteria
 

@@ -127,7 +127,7 @@ Partial Public Class FRM_Main
 
 #Region "Edit section view Properties"
 
-    Private Sub TOG_CF_TAB_0_PressedChanged(ByVal a As Object, ByVal b As EventArgs) Handles CfTab0Toggle.Click, CfTab1Toggle.Click, CfTab2Toggle.Click, CfTab3Toggle.Click, CfTab4Toggle.Click
+    Private Sub TOG_CF_TAB_0_PressedChanged(ByVal a As Object, ByVal b As EventArgs) Handles CfTab0ToggleOne.Click, CfTab0ToggleTwo.Click, CfTab0ToggleThree.Click, CfTab0ToggleFour.Click, CfTabToggleFive.Click
         Dim x As Integer
         x = UnitConversions.SelectedLoadCase
         x = GetMyDSparent(Project3D.DesignSections, x)
@@ -437,7 +437,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub BTN_CPT_ButtonClick(ByVal a As Object, ByVal b As EventArgs) Handles CptButton.ButtonClick
+    Private Sub BTN_CPT_ButtonClick(ByVal a As Object, ByVal b As EventArgs) Handles CptSplitButton.ButtonClick
 
 
         Dim IndexSelected As Integer
@@ -454,7 +454,7 @@ Partial Public Class FRM_Main
 #End Region
 
 #Region "SAP2000 Style Codes editor"
-    Private Sub RBTN_SCODES_EDIT_ButtonClick(ByVal a As Object, ByVal b As EventArgs) Handles SoilCodesEditButton.ButtonClick
+    Private Sub RBTN_SCODES_EDIT_ButtonClick(ByVal a As Object, ByVal b As EventArgs) Handles ScodesEditSplitButton.ButtonClick
         Dim mydialog As New FRM_SoilCodeSummary(UnitConversions.SelectedLoadCase, True)
     End Sub
 #End Region

@@ -113,7 +113,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub BTN_CheckMethods_Click(a As Object, b As EventArgs) Handles btn_AxGeo_SuggestMainNtypes.Click
+    Private Sub BTN_CheckMethods_Click(a As Object, b As EventArgs) Handles CheckMethodsButton.Click
         If Project3D.DesignSections(SelectedLoadCase).NHsettingsAreSuggested = False Then
             If MsgBox("The N-Ntypes visible on the table do not match the designProgram's suggested Settings." & vbNewLine & vbNewLine &
             "Would you like to apply this recommended settings set for the various pile/lateral/Fd tabs?", MsgBoxStyle.YesNo,
@@ -159,7 +159,7 @@ Partial Public Class FRM_Main
         refreshViews()
     End Sub
 
-    Private Sub RBTM_STR_Standard_0_Click(a As Object, b As EventArgs) Handles rbtm_STR_Standard_0.Click
+    Private Sub RBTM_STR_Standard_0_Click(a As Object, b As EventArgs) Handles StandardButton0.Click
         Dim UnTextTeing As String
         If StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 60244) Else UnTextTeing = TextDecoder.Decode("", 58974)
         Dim i As Integer
@@ -178,7 +178,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub RBTM_STR_Standard_1_Click(a As Object, b As EventArgs) Handles rbtm_STR_Standard_1.Click
+    Private Sub RBTM_STR_Standard_1_Click(a As Object, b As EventArgs) Handles StandardButton1.Click
         Dim UnTextTeing As String
         If StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 62128) Else UnTextTeing = TextDecoder.Decode("", 59793)
         Dim i As Integer
@@ -198,7 +198,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub RBTM_STR_Standard_1_CAN_Click(a As Object, b As EventArgs) Handles rbtm_STR_Standard_1_CAN.Click
+    Private Sub RBTM_STR_Standard_1_CAN_Click(a As Object, b As EventArgs) Handles StandardCanButton.Click
         Dim UnTextTeing As String
         If StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 60355) Else UnTextTeing = TextDecoder.Decode("", 58175)
         Dim i As Integer
@@ -217,7 +217,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub RBTM_STR_Standard_2_Click(a As Object, b As EventArgs) Handles rbtm_STR_Standard_2.Click
+    Private Sub RBTM_STR_Standard_2_Click(a As Object, b As EventArgs) Handles StandardButton2.Click
         IsDesignMode = True
         Dim UnTextTeing As String
 
@@ -237,7 +237,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub RBTM_STR_Standard_3_Click(a As Object, b As EventArgs) Handles rbtm_STR_Standard_3.Click
+    Private Sub RBTM_STR_Standard_3_Click(a As Object, b As EventArgs) Handles StandardButton3.Click
         Dim UnTextTeing As String
         If StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 63060) Else UnTextTeing = TextDecoder.Decode("", 63641)
         Dim i As Integer
@@ -255,7 +255,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub RBTM_STR_Standard_4_Click(a As Object, b As EventArgs) Handles rbtm_STR_Standard_4.Click
+    Private Sub RBTM_STR_Standard_4_Click(a As Object, b As EventArgs) Handles StandardButton4.Click
         Dim UnTextTeing As String
         If StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 57570) Else UnTextTeing = TextDecoder.Decode("", 60747)
         Dim i As Integer
@@ -272,7 +272,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub RBTM_STR_Standard_5_Click(a As Object, b As EventArgs) Handles rbtm_STR_Standard_5.Click
+    Private Sub RBTM_STR_Standard_5_Click(a As Object, b As EventArgs) Handles StandardButton5.Click
         Dim UnTextTeing As String
         If StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 62728) Else UnTextTeing = TextDecoder.Decode("", 61549)
         Dim i As Integer
@@ -290,7 +290,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub BTN_CPT_TipAdvanced_Click(a As Object, b As EventArgs) Handles btn_CPT_TipAdvanced.Click
+    Private Sub BTN_CPT_TipAdvanced_Click(a As Object, b As EventArgs) Handles TipAdvancedButton.Click
         Try
             Dim myDS As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
             Dim stg As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
@@ -304,14 +304,14 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub BTN_TrapezoidalLoads_Click(a As Object, b As EventArgs) Handles btn_TrapezoidalLoads.Click
+    Private Sub BTN_TrapezoidalLoads_Click(a As Object, b As EventArgs) Handles TrapezoidalLoadsButton.Click
         Dim Tcal As New TrapSetupForm(Project3D.DesignSections(SelectedLoadCase).Anchors3(0).ALS, Project3D.DesignSections(SelectedLoadCase).Nstages)
         Tcal.ShowDialog()
         refreshViews()
     End Sub
 
 
-    Private Sub TOG_ANALYSIS_SINGLE_PILE_Click(a As Object, b As EventArgs) Handles tog_ANALYSIS_SINGLE_PILE.Click, DeepModeToggle1.Click, tog_ANALYSIS_OTHER.Click
+    Private Sub TOG_ANALYSIS_SINGLE_PILE_Click(a As Object, b As EventArgs) Handles AnalysisSinglePileToggle.Click, DeepModeToggle1.Click, DeepModeToggle0.Click
         Dim user As String = CStr(a.Tag)
         Dim val As Integer = CInt(user)
         Try
@@ -327,7 +327,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub BTN_EDIT_PILE_CAP_Click(a As Object, b As EventArgs) Handles BTN_EDIT_pileCap.Click
+    Private Sub BTN_EDIT_PILE_CAP_Click(a As Object, b As EventArgs) Handles EditPileCapButton.Click
         Try
             Dim thisDS As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
             If Project3D.DesignSections(thisDS).Footings.Count = 0 Then
@@ -347,7 +347,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub BTN_PILE_CAP_WIZ_Click(a As Object, b As EventArgs) Handles btn_PileGroupCap_Wizard.Click
+    Private Sub BTN_PILE_CAP_WIZ_Click(a As Object, b As EventArgs) Handles PileCapWizardButton.Click
         Try
             Dim thisDS As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
             Dim IG As Boolean = True
@@ -373,7 +373,7 @@ Partial Public Class FRM_Main
         End If
     End Sub
 
-    Private Sub BTN_EditPileAnalysisProfile_Click(a As Object, b As EventArgs) Handles btn_EditPileAnalysisProfile.Click
+    Private Sub BTN_EditPileAnalysisProfile_Click(a As Object, b As EventArgs) Handles EditProfileButton.Click
         Dim index As Integer = ProfileComboBox.SelectedIndex
         index = Max(index, 0)
         Dim SettingsWindow As New FRM_HelicalAnalysisSettings(PileAnalysisProfiles(index).H, -1, -1)

@@ -12,7 +12,7 @@ Imports dxSectionTriangulator.Master_triangulation
 Partial Public Class FRM_Main
     Inherits System.Windows.Forms.Form
 
-    Private Sub RTXT_ax_Validating(sender As Object, e As CancelEventArgs) Handles RTXT_ax.Validating
+    Private Sub RTXT_ax_Validating(sender As Object, e As CancelEventArgs) Handles AxNumericUpDown.Validating
         Try
             Dim value As Double = sender.Value
 
@@ -37,7 +37,7 @@ Partial Public Class FRM_Main
             e.Cancel = False
         End Try
     End Sub
-    Private Sub RTXT_EQ_Az_ValueChanged(sender As Object, e As EventArgs) Handles RTXT_EQ_Az.ValueChanged
+    Private Sub RTXT_EQ_Az_ValueChanged(sender As Object, e As EventArgs) Handles AzNumericUpDown.ValueChanged
         RTXT_aZ_Validated(sender, e)
     End Sub
 
@@ -46,12 +46,12 @@ Partial Public Class FRM_Main
         refreshViews()
     End Sub
 
-    Private Sub BTN_CheckUpdates_Click(sender As Object, e As EventArgs) Handles BTN_CheckUpdates.Click
+    Private Sub BTN_CheckUpdates_Click(sender As Object, e As EventArgs) Handles CheckUpdatesButton.Click
         Dim uu As New UpdateCheckModule.UpdateChecker
         uu.CheckUpdates()
     End Sub
 
-    Private Sub BTN_STRC_AS_2159_Click(sender As Object, e As EventArgs) Handles BTN_STRC_AS_2159.Click
+    Private Sub BTN_STRC_AS_2159_Click(sender As Object, e As EventArgs) Handles SteelCodeOption5.Click
 
 
     End Sub
@@ -87,7 +87,7 @@ Partial Public Class FRM_Main
         Invalidate()
     End Sub
 
-    Private Sub BTN_RiskSettings_Click(sender As Object, e As EventArgs) Handles BTN_RiskSettings.Click
+    Private Sub BTN_RiskSettings_Click(sender As Object, e As EventArgs) Handles RiskSettingsButton.Click
         Dim ds As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim stage As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
         Dim f As New FRM_RiskSettings(CountryLookup.Project3D.DesignSections(ds), stage)
@@ -139,7 +139,7 @@ Partial Public Class FRM_Main
     Private Sub TOG_DeformedMesh_PressedChanged(sender As Object, e As EventArgs) Handles DeformedMeshToggle.PressedChanged
 
     End Sub
-    Private Sub TOG_CAP_PILE_R_NotVisib_Click(sender As Object, e As EventArgs) Handles CapPileToggle1.Click, CapPileToggle2.Click, CapPileToggle3.Click, CapPileToggle4.Click, CapPileToggle5.Click, CapPileToggle6.Click, CapPileToggle7.Click
+    Private Sub TOG_CAP_PILE_R_NotVisib_Click(sender As Object, e As EventArgs) Handles CapPileNotVisibleToggle1.Click, CapPileNotVisibleToggle2.Click, CapPileNotVisibleToggle3.Click, CapPileNotVisibleToggle4.Click, CapPileNotVisibleToggle5.Click, CapPileNotVisibleToggle6.Click, CapPileNotVisibleToggle.Click
         LateralPileDrawing.DrawingSettings.DisplayUnitIndex = sender.Tag
         refreshViews()
     End Sub
@@ -160,7 +160,7 @@ Partial Public Class FRM_Main
         refreshViews()
     End Sub
 
-    Private Sub BTN_EditBridgeModel_Click(sender As Object, e As EventArgs)
+    Private Sub BTN_EditBridgeModel_Click(sender As Object, e As EventArgs) Handles BridgeEditElementsButton.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase
         ds = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
         Dim d As New BridgeEditorForm(CountryLookup.Project3D.DesignSections(ds), CountryLookup.Project3D.DesignSections(ds).Bridge.ofr)
@@ -168,7 +168,7 @@ Partial Public Class FRM_Main
         refreshViews()
     End Sub
 
-    Private Sub Button7_Click(sender As Object, e As EventArgs) Handles BTN_Strc_Bridge_deck_restraints.Click
+    Private Sub Button7_Click(sender As Object, e As EventArgs) Handles ActionButtonD.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase
         ds = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
         Dim d As New BridgeEditorForm(CountryLookup.Project3D.DesignSections(ds), CountryLookup.Project3D.DesignSections(ds).Bridge.ofr)
@@ -176,12 +176,12 @@ Partial Public Class FRM_Main
         refreshViews()
     End Sub
 
-    Private Sub Button17_Click(sender As Object, e As EventArgs) Handles Button17.Click
+    Private Sub Button17_Click(sender As Object, e As EventArgs) Handles ActionButtonC.Click
         Dim f As New Form_SpanSections
         f.ShowDialog()
     End Sub
 
-    Private Sub Bridge_EditPiers_Click(sender As Object, e As EventArgs) Handles Bridge_EditPiers.Click
+    Private Sub Bridge_EditPiers_Click(sender As Object, e As EventArgs) Handles EditPiersButton.Click
         Dim ds As Integer = 0
         Dim frmFF As New PierEditorForm(ds)
         frmFF.ShowDialog()
@@ -235,7 +235,7 @@ Partial Public Class FRM_Main
         End If
     End Sub
 
-    Private Sub TOG_SETTLE_DEFAULT_Click(sender As Object, e As EventArgs) Handles TOG_SETTLE_DEFAULT.Click, SettleCurveToggle2.Click
+    Private Sub TOG_SETTLE_DEFAULT_Click(sender As Object, e As EventArgs) Handles SettleDefaultToggle.Click, SettleDefaultAltToggle.Click
         Dim ds As Integer = UnitConversions.SelectedLoadCase
         ds = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, ds)
         Dim message = "Warning: This will also apply to all stages for this design section.!!!"
@@ -286,7 +286,7 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
-    Private Sub TOG_TORQUE_METHOD_ADVANCED_PressedChanged(sender As Object, e As EventArgs) Handles TorqueMethodToggle1.Click, TorqueMethodToggle2.Click, TorqueMethodToggle3.Click
+    Private Sub TOG_TORQUE_METHOD_ADVANCED_PressedChanged(sender As Object, e As EventArgs) Handles TorqueMethodAdvancedToggle.Click, AdvancedMethodToggle.Click, AdvancedMethodAltToggle.Click
         Dim ds As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         For s = 1 To CountryLookup.Project3D.DesignSections(ds).Stages.Count - 1
             CountryLookup.Project3D.DesignSections(ds).Stages(s).d.TorqueMethod = sender.Tag
@@ -346,20 +346,20 @@ Partial Public Class FRM_Main
         End If
     End Sub
 
-    Private Sub SPLT_SEISMIC_OPTS_ButtonClick(sender As Object, e As EventArgs)
+    Private Sub SPLT_SEISMIC_OPTS_ButtonClick(sender As Object, e As EventArgs) Handles MenuSplitButton.ButtonClick
 
     End Sub
 
-    Private Sub BTN_TimeHistories_Click(sender As Object, e As EventArgs) Handles BTN_TimeHistories.Click
+    Private Sub BTN_TimeHistories_Click(sender As Object, e As EventArgs) Handles TimeHistoriesButton.Click
         Dim f As New FRM_timeHistory
         f.ShowDialog()
     End Sub
 
-    Private Sub TOG_PERFORM_CONSOLIDATION_Click(sender As Object, e As EventArgs) Handles TOG_PERFORM_CONSOLIDATION.Click
+    Private Sub TOG_PERFORM_CONSOLIDATION_Click(sender As Object, e As EventArgs) Handles ConsolidationToggle.Click
 
     End Sub
 
-    Private Sub BTN_EDIT_CONSOLIDATATION_DATES_Click(sender As Object, e As EventArgs) Handles BTN_EDIT_CONSOLIDATATION_DATES.Click
+    Private Sub BTN_EDIT_CONSOLIDATATION_DATES_Click(sender As Object, e As EventArgs) Handles EditConsolidationDatesButton.Click
     End Sub
 
 End Class

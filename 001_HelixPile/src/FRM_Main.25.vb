@@ -216,7 +216,7 @@ Partial Public Class FRM_Main
             End If
         End If
     End Sub
-    Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click
+    Private Sub Button6_Click(sender As Object, e As EventArgs) Handles SixthActionButton.Click
         If DynVideoPause Then
             If DynamicTimestepComboBox.SelectedIndex < DynamicTimestepComboBox.Items.Count - 1 Then
                 VideoRefreshTimer.Interval = 45
@@ -235,7 +235,7 @@ Partial Public Class FRM_Main
         End If
         If DynamicTimestepComboBox.SelectedIndex = DynamicTimestepComboBox.Items.Count - 1 Then Call VideoRefreshTimer.Stop()
     End Sub
-    Private Sub BTN_DynamicSettings_Click(sender As Object, e As EventArgs) Handles BTN_DynamicSettings.Click
+    Private Sub BTN_DynamicSettings_Click(sender As Object, e As EventArgs) Handles DynamicSettingsButton.Click
         Dim DesignsectionInd As Integer = SelectedLoadCase
         Dim st As Integer = Math.Max(0, Math.Min(Project3D.DesignSections(SelectedLoadCase).CurrentStage, Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
 
@@ -252,16 +252,16 @@ Partial Public Class FRM_Main
         Call refreshViews()
     End Sub
 
-    Private Sub GroupBox1_Enter(sender As Object, e As EventArgs) Handles GroupBox1.Enter
+    Private Sub GroupBox1_Enter(sender As Object, e As EventArgs) Handles FirstGroupBox.Enter
 
     End Sub
 
 
-    Private Sub TOG_ANALYSIS_WINKLER_PressedChanged(sender As Object, e As EventArgs) Handles TOG_ANALYSIS_WINKLER.PressedChanged
+    Private Sub TOG_ANALYSIS_WINKLER_PressedChanged(sender As Object, e As EventArgs) Handles AnalysisWinklerToggle.PressedChanged
 
     End Sub
 
-    Private Sub TOG_LAT_DEFINED_PressedChanged(sender As Object, e As EventArgs) Handles LatDefinedToggle.Click, LatPushoverToggle.Click, LatDynamicToggle.Click, LatStaticToggle.Click
+    Private Sub TOG_LAT_DEFINED_PressedChanged(sender As Object, e As EventArgs) Handles LatDefinedToggle.Click, LatPushoverToggle.Click, LatDynamicToggle.Click, LatDefinedClickToggle.Click
         Dim js As Integer = sender.Value
     End Sub
     Private Sub TOG_LAT_DEFINED_PressedChanged_1(sender As Object, e As EventArgs) Handles LatDefinedToggle.PressedChanged

@@ -64,7 +64,7 @@ Partial Public Class FRM_Main
         refreshViews()
     End Sub
 
-    Private Sub TOG_STRIPS_Mxx_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StripsMxxToggle1.Click, StripsMxxToggle2.Click, StripsMxxToggle3.Click
+    Private Sub TOG_STRIPS_Mxx_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StripsMxxToggle.Click, StripsMxxAltToggle.Click, StripsMxxThirdToggle.Click
 
         If sender.pressed Then
             LateralPileDrawing.DrawingSettings.NoSelection = sender.tag
@@ -165,7 +165,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub TOG_TEXAS_CONE_TXDOT_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TexasConeToggle1.Click, TexasConeToggle2.Click, TexasConeToggle3.Click
+    Private Sub TOG_TEXAS_CONE_TXDOT_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TexasConeTxdotToggle.Click, TexasConeTxdotAltToggle.Click, TexasConeTxdotThirdToggle.Click
 
         Try
             Dim S As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
@@ -339,7 +339,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub BTN_LEM_EQ_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LemEqButton.Click
+    Private Sub BTN_LEM_EQ_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LemEqToggle.Click
         Dim lS As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
         Dim li As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
@@ -486,7 +486,7 @@ Partial Public Class FRM_Main
             End Try
         End If
     End Sub
-    Private Sub TOG_DCP_IGNORE_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DcpIgnoreToggle1.Click, DcpIgnoreToggle2.Click
+    Private Sub TOG_DCP_IGNORE_PressedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DcpIgnoreToggle.Click, DcpIgnoreSecondToggle.Click
 
 
         Dim ls As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, UnitConversions.SelectedLoadCase)

@@ -100,7 +100,7 @@ Partial Public Class FRM_Main
         Return importer
     End Function
 
-    Private Sub SPL_IMPORT_LOADS_ButtonClick(sender As Object, e As System.EventArgs) Handles SPL_IMPORT_LOADS.ButtonClick
+    Private Sub SPL_IMPORT_LOADS_ButtonClick(sender As Object, e As System.EventArgs) Handles ImportLoadsSplitButton.ButtonClick
         Dim names As New List(Of String)
         Dim counter As Integer = 0
         Dim selector As FRM_SelectFromList
@@ -141,14 +141,14 @@ Partial Public Class FRM_Main
         Return launched
     End Function
 
-    Private Sub BTN_ADD_NEW_LOADIMPORTER_Click(sender As Object, e As System.EventArgs) Handles BTN_ADD_NEW_LOADIMPORTER.Click
+    Private Sub BTN_ADD_NEW_LOADIMPORTER_Click(sender As Object, e As System.EventArgs) Handles AddLoadImporterButton.Click
         Dim newImporter As New LoadImportData.LoadImporter With {.NAME = TextDecoder.Decode("", 57943) & CStr(CountryLookup.Project3D.LoadImports.Count + 1)}
         If HandleLoadImporterFormLaunch(newImporter) Then
             CountryLookup.Project3D.LoadImports.Add(newImporter)
         End If
     End Sub
 
-    Private Sub BTN_ImportDINGO_Click(sender As Object, e As System.EventArgs) Handles BTN_ImportDINGO.Click
+    Private Sub BTN_ImportDINGO_Click(sender As Object, e As System.EventArgs) Handles ImportDingoButton.Click
         Try
             Dim fileDialog As New System.Windows.Forms.OpenFileDialog()
             fileDialog.Title = TextDecoder.Decode("", 60725)
@@ -175,12 +175,12 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
-    Private Sub BTN_SuProfileLists_Click(sender As Object, e As System.EventArgs) Handles BTN_SuProfileLists.Click
+    Private Sub BTN_SuProfileLists_Click(sender As Object, e As System.EventArgs) Handles SuProfileListsButton.Click
         Dim selectedIndex As Integer = -1
         Dim result = (New FRM_SuProfile(CountryLookup.Project3D.SuProfiles, selectedIndex)).getVals
     End Sub
 
-    Private Sub BTN_Calibrate_Click(sender As Object, e As System.EventArgs) Handles BTN_Calibrate.Click
+    Private Sub BTN_Calibrate_Click(sender As Object, e As System.EventArgs) Handles CalibrateButton.Click
         Dim options As New SettlementFitting.CurveOptions()
         Dim fitness As New SettlementFitting.SettlementFitness()
         Dim sectionIndex As Integer = UnitConversions.SelectedLoadCase
@@ -198,14 +198,14 @@ Partial Public Class FRM_Main
         End If
     End Sub
 
-    Private Sub BTN_TipResponseFactors_Click(sender As Object, e As System.EventArgs) Handles BTN_TipResponseFactors.Click
+    Private Sub BTN_TipResponseFactors_Click(sender As Object, e As System.EventArgs) Handles TipResponseFactorsButton.Click
         If (New FRM_TipResponseFactors(UnitConversions.SelectedLoadCase, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage)).getVALS Then
             SummaryTableBuilder.ExamineAllLinks(UnitConversions.SelectedLoadCase, CountryLookup.Project3D.DesignSections)
             refreshViews()
         End If
     End Sub
 
-    Private Sub BTN_ImportDingoExcel_Click(sender As Object, e As System.EventArgs) Handles BTN_ImportDingoExcel.Click
+    Private Sub BTN_ImportDingoExcel_Click(sender As Object, e As System.EventArgs) Handles ImportDingoExcelButton.Click
         Try
             Dim fileDialog As New System.Windows.Forms.OpenFileDialog()
             fileDialog.Title = TextDecoder.Decode("", 59718)
@@ -231,7 +231,7 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
-    Private Sub BTN_ExportDeepFNDtoJSON_Click(sender As Object, e As System.EventArgs) Handles BTN_ExportDeepFNDtoJSON.Click
+    Private Sub BTN_ExportDeepFNDtoJSON_Click(sender As Object, e As System.EventArgs) Handles ExportDeepFndJsonButton.Click
         Try
             Dim saveDialog As New System.Windows.Forms.SaveFileDialog()
             saveDialog.Title = TextDecoder.Decode("", 62511)

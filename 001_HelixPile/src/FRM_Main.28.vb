@@ -3,7 +3,7 @@ Imports System.IO
 Partial Public Class FRM_Main
     Inherits System.Windows.Forms.Form
 
-    Private Sub BTN_DingoImportMult_click(sender As Object, e As EventArgs) Handles BTN_DingoImportMult.Click
+    Private Sub BTN_DingoImportMult_click(sender As Object, e As EventArgs) Handles DingoImportMultButton.Click
 
         Dim path As String = ""
         Dim files As New List(Of String)
@@ -112,7 +112,7 @@ Partial Public Class FRM_Main
                    If(errorCount = 0, MessageBoxIcon.Information, MessageBoxIcon.Warning))
     End Sub
 
-    Private Sub BTN_ImportMultipleDingo_Click(sender As Object, e As EventArgs) Handles BTN_ImportMultipleDingo.Click
+    Private Sub BTN_ImportMultipleDingo_Click(sender As Object, e As EventArgs) Handles ImportMultipleDingoButton.Click
 
         Dim path As String = ""
         Dim files As New List(Of String)

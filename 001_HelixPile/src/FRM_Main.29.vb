@@ -12,7 +12,7 @@ Partial Public Class FRM_Main
     ''' Import many DeepFND files having the same geometry and soil layer stuff, but only differring in DeepFND calibrations and then match
     ''' Boring to the calibrations
     ''' </summary>
-    Private Sub BTN_ImportMultipleDeepFNDandCalibrate_Click(a As Object, b As EventArgs) Handles BTN_ImportMultipleDeepFNDandCalibrate.Click
+    Private Sub BTN_ImportMultipleDeepFNDandCalibrate_Click(a As Object, b As EventArgs) Handles ImportMultipleDeepFndButton.Click
 
 
         Dim outputPath As String = ""
@@ -139,7 +139,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub BTN_FlattenJSONfiles_Click(a As Object, b As EventArgs) Handles BTN_FlattenJSONfiles.Click
+    Private Sub BTN_FlattenJSONfiles_Click(a As Object, b As EventArgs) Handles FlattenJsonFilesButton.Click
 
 
         Try
@@ -212,7 +212,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub btn_ImportFHWAdb_Click(a As Object, b As EventArgs) Handles btn_ImportFHWAdb.Click
+    Private Sub btn_ImportFHWAdb_Click(a As Object, b As EventArgs) Handles ImportFhwaDbButton.Click
 
 
         'First ask which DB to open and where.
@@ -253,7 +253,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub BTN_FitBestBoring_Click(a As Object, b As EventArgs) Handles BTN_FitBestBoring.Click
+    Private Sub BTN_FitBestBoring_Click(a As Object, b As EventArgs) Handles FitBestBoringButton.Click
         'refit the best boring to the current single design section.
 
         Try

@@ -14,7 +14,6 @@ Partial Public Class FRM_Main
 
     Public WithEvents autosaveTimer As System.Windows.Forms.Timer
 
-    Private Property BoringBox As Elegant.Ui.ComboBox
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -56,17 +55,17 @@ Partial Public Class FRM_Main
             MsgBox(modlist.Count & " Pile Datası Modify Edildi!", vbOKOnly, AppTitle)
         End If
     End Sub
-    Private Sub BTN_PILOT_FIX_OLD_METRIC_Click(sender As Object, e As EventArgs) Handles BTN_PILOT_FIX_OLD_METRIC.Click
+    Private Sub BTN_PILOT_FIX_OLD_METRIC_Click(sender As Object, e As EventArgs) Handles PilotFixOldMetricButton.Click
         CorrectMetricPilotTests()
     End Sub
 
 
-    Private Sub SPLT_AI_CHAT_ButtonClick(sender As Object, e As EventArgs) Handles SPLT_AI_CHAT.ButtonClick
+    Private Sub SPLT_AI_CHAT_ButtonClick(sender As Object, e As EventArgs) Handles AiChatSplitButton.ButtonClick
         Dim frm As New FRM_AI_CHAT()
         Activate()
     End Sub
 
-    Private Sub BTN_PilePlugging_Click(sender As Object, e As EventArgs) Handles BTN_PilePlugging.Click
+    Private Sub BTN_PilePlugging_Click(sender As Object, e As EventArgs) Handles PilePluggingButton.Click
         Try
             Dim curitem = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
             Dim curx = Project3D.DesignSections(SelectedLoadCase).PileBoringPointIndex
@@ -82,7 +81,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub BTN_Workshops_Click(sender As Object, e As EventArgs) Handles BTN_Workshops.Click
+    Private Sub BTN_Workshops_Click(sender As Object, e As EventArgs) Handles WorkshopsButton.Click
         Try
             Dim psi As New ProcessStartInfo()
             psi.FileName = "https://www.workshops.example/"
@@ -98,7 +97,7 @@ Partial Public Class FRM_Main
         End Try
     End Sub
 
-    Private Sub BTN_ImportSoils_Click(sender As Object, e As EventArgs) Handles BTN_ImportSoils.Click
+    Private Sub BTN_ImportSoils_Click(sender As Object, e As EventArgs) Handles ImportSoilsButton.Click
         Dim f1 As New OpenFileDialog
         f1.Filter = "HelixPile XML File|*.xml"
         If ShowWarnings = True Then

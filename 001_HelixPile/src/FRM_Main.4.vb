@@ -425,7 +425,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub btnSnapOption_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SnapOptionsButton.Click
+    Private Sub btnSnapOption_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SnapOptionButton.Click
 
         Dim blah As New FRM_Snap(ToleranceValue)
         Try

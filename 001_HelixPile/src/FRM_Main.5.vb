@@ -355,7 +355,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub btnProjectInfo_Click(a As Object, b As EventArgs) Handles btnProjectInfo.Click
+    Private Sub btnProjectInfo_Click(a As Object, b As EventArgs) Handles ProjectInfoButton.Click
         HandleProjectInfoChange(True)
     End Sub
 
@@ -426,7 +426,7 @@ Partial Public Class FRM_Main
     End Sub
 
 
-    Private Sub BTN_MoveModel_Click(a As Object, b As EventArgs) Handles BTN_MoveModel.Click
+    Private Sub BTN_MoveModel_Click(a As Object, b As EventArgs) Handles MoveModelButton.Click
 
         Dim DSi As Integer = SelectedLoadCase
         DSi = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, DSi)

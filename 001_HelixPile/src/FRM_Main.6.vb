@@ -210,7 +210,7 @@ Partial Public Class FRM_Main
 
 #Region "   Ribbon buttons"
 
-    Private Sub BTN_Helical_Click(a As Object, b As EventArgs) Handles btnHelixDatabaseTool.Click
+    Private Sub BTN_Helical_Click(a As Object, b As EventArgs) Handles HelicalButton.Click
 
         If New FRM_Helical(0, SelectedLoadCase).GetValues Then
             Call ResetCalculatedDesignSection(Project3D.DesignSections)
@@ -223,7 +223,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub btnSoilTypes_Click(sender As Object, e As EventArgs) Handles btnSoilTypes.ButtonClick
+    Private Sub btnSoilTypes_Click(sender As Object, e As EventArgs) Handles SoilTypesSplitButton.ButtonClick
 
         Dim FRM As New SoilData(SelectedLoadCase, 1, False)
 
@@ -242,7 +242,7 @@ Partial Public Class FRM_Main
 
     End Sub
 
-    Private Sub btnMaterials_Click(sender As Object, e As EventArgs) Handles BTN_Material.ButtonClick, btnMaterials.Click
+    Private Sub btnMaterials_Click(sender As Object, e As EventArgs) Handles MaterialsSplitButton.ButtonClick, MaterialsButton.Click
 
         Dim FRM As New FRM_StructuralMaterials(0, 1, False)
 
@@ -250,7 +250,7 @@ Partial Public Class FRM_Main
         Invalidate()
 
     End Sub
-    Private Sub btnSteel_Click(sender As Object, e As EventArgs) Handles btnSteel.Click
+    Private Sub btnSteel_Click(sender As Object, e As EventArgs) Handles SteelButton.Click
 
         Dim FRM As New FRM_StructuralMaterials(0, 0, False)
 
@@ -272,7 +272,7 @@ Partial Public Class FRM_Main
 
     End Function
 
-    Private Sub btnCalcAll_Click(sender As Object, e As EventArgs) Handles btnCalcAll.Click
+    Private Sub btnCalcAll_Click(sender As Object, e As EventArgs) Handles CalcAllButton.Click
         If SkipAnalysisDueToConsistencyChecks Then Exit Sub
         PerformAllCalcs(False)
         If AnalysisWarningCount > 15 Then

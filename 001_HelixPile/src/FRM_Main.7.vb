@@ -1,7 +1,7 @@
 Partial Public Class FRM_Main
     Inherits System.Windows.Forms.Form
 
-    Private Sub BTN_SCODES_GEN_EUR07_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles jkf.Click, jkg.Click, jkh.Click, jki.Click, jkj.Click, jkk.Click, jzo.Click, jzp.Click, jzq.Click, kbk.Click, kbl.Click, kdi.Click, kdj.Click, kdq.Click, kdr.Click, kee.Click, kef.Click
+    Private Sub BTN_SCODES_GEN_EUR07_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ScodesGenEur07Button.Click, ScodesGenEur07ToggleButton.Click, ScodesGenEur07ButtonTwo.Click, ScodesGenEur07ButtonThree.Click, ScodesGenEur07ButtonFour.Click, ScodesGenEur07ButtonFive.Click, ScodesGenEur07Button2.Click, ScodesGenEur07SecondButton.Click, ScodesGenEur07ThirdButton.Click, ScodesGenEur07Button3.Click, ScodesGenEur07SecondButton2.Click, ScodesGenButton.Click, ScodesGenAltButton.Click, ScodesGenThirdButton.Click, ScodesGenFourthButton.Click, ScodesGenFifthButton.Click, ScodesGenSixthButton.Click
         Dim index2Cases() As Integer = Nothing
         Dim codeOK() As Boolean = Nothing
         Dim aKinks() As Integer = Nothing

@@ -359,8 +359,8 @@ RefreshAll:
         End If
     End Sub
 
-    Private Sub BTN_STRC_EUR_Click(sender As Object, e As System.EventArgs) Handles StructuralCodeButton1.Click _
-, StructuralCodeButton2.Click, StructuralCodeButton3.Click, StructuralCodeButton4.Click, StructuralCodeButton5.Click, StructuralCodeButton6.Click, StructuralCodeButton7.Click
+    Private Sub BTN_STRC_EUR_Click(sender As Object, e As System.EventArgs) Handles StrcEurButton.Click _
+, StrcEurButtonTwo.Click, StrcEurButtonThree.Click, StrcEurButtonFour.Click, StrcEurButtonFive.Click, StrcEurButtonSix.Click, StrcEurButton2.Click
 
         Dim MySection As Integer = UnitConversions.SelectedLoadCase
         MySection = GetMyDSparent(CountryLookup.Project3D.DesignSections, MySection)

@@ -1,7 +1,6 @@
 ' The main window's layout: every control that FRM_Main's Designer pieces declare, created and placed
 ' in the plainest working form. The ribbon's tabs hold its groups and the groups their controls in the
 ' order the pieces declare them; a split button or drop down opens the popup declared after it.
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class FRM_Main
 
     'Required by the Windows Form Designer
@@ -3357,12 +3356,14 @@ Partial Public Class FRM_Main
         Me.DeepModeToggle0.Name = "DeepModeToggle0"
         Me.DeepModeToggle0.Size = New System.Drawing.Size(120, 24)
         Me.DeepModeToggle0.Text = "Deep Mode 0"
+        Me.DeepModeToggle0.Tag = "0"
         '
         'DeepModeToggle1
         '
         Me.DeepModeToggle1.Name = "DeepModeToggle1"
         Me.DeepModeToggle1.Size = New System.Drawing.Size(120, 24)
         Me.DeepModeToggle1.Text = "Deep Mode 1"
+        Me.DeepModeToggle1.Tag = "1"
         '
         'EditRibbonGroup
         '

@@ -103,7 +103,7 @@ Partial Public Class FRM_Main
         End Try
 
     End Sub
-    Private Sub buttonAddBlankDS_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles AddBlankDesignSectionButton.Click
+    Private Sub buttonAddBlankDS_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles AddBlankDsButton.Click
         Dim nn As Integer = System.Math.Max(SelectedLoadCase, 0)
 
         addNewDesignSection(nn)
@@ -253,7 +253,7 @@ Partial Public Class FRM_Main
 
 #Region "Torque Factor"
 
-    Private Sub SplitButton1_ButtonClick(ByVal a As Object, ByVal b As System.EventArgs) Handles TorqueProfilesSplitButton.ButtonClick
+    Private Sub SplitButton1_ButtonClick(ByVal a As Object, ByVal b As System.EventArgs) Handles ProfileSplitButton.ButtonClick
         Dim frmtorque As New FRM_TorqueProfiles(SelectedLoadCase, 0)
         If frmtorque.GetValues Then
 
