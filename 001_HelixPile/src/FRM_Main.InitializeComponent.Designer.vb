@@ -996,6 +996,7 @@ Partial Public Class FRM_Main
         Me.MeasurementUnitsComboBox.Name = "MeasurementUnitsComboBox"
         Me.MeasurementUnitsComboBox.Size = New System.Drawing.Size(120, 21)
         Me.MeasurementUnitsComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.MeasurementUnitsComboBox.Items.AddRange(New Object() {"Measurement Units 1", "Measurement Units 2"})
         '
         'SecondRibbonTab
         '
@@ -1132,6 +1133,9 @@ Partial Public Class FRM_Main
         '
         Me.NquTipInput.Name = "NquTipInput"
         Me.NquTipInput.Size = New System.Drawing.Size(120, 21)
+        Me.NquTipInput.DecimalPlaces = 2
+        Me.NquTipInput.Maximum = New Decimal(New Integer() {1000000, 0, 0, 0})
+        Me.NquTipInput.Minimum = New Decimal(New Integer() {1000000, 0, 0, -2147483648})
         '
         'SecondLabel
         '
@@ -1143,6 +1147,9 @@ Partial Public Class FRM_Main
         '
         Me.WallLevelInput.Name = "WallLevelInput"
         Me.WallLevelInput.Size = New System.Drawing.Size(120, 21)
+        Me.WallLevelInput.DecimalPlaces = 2
+        Me.WallLevelInput.Maximum = New Decimal(New Integer() {1000000, 0, 0, 0})
+        Me.WallLevelInput.Minimum = New Decimal(New Integer() {1000000, 0, 0, -2147483648})
         '
         'WaterOptionsSplitButton
         '
@@ -2321,6 +2328,9 @@ Partial Public Class FRM_Main
         '
         Me.DeltaDepthInput.Name = "DeltaDepthInput"
         Me.DeltaDepthInput.Size = New System.Drawing.Size(120, 21)
+        Me.DeltaDepthInput.DecimalPlaces = 2
+        Me.DeltaDepthInput.Maximum = New Decimal(New Integer() {1000000, 0, 0, 0})
+        Me.DeltaDepthInput.Minimum = New Decimal(New Integer() {1000000, 0, 0, -2147483648})
         '
         'MaxDepthLabel
         '
@@ -2332,6 +2342,9 @@ Partial Public Class FRM_Main
         '
         Me.MaxDepthInput.Name = "MaxDepthInput"
         Me.MaxDepthInput.Size = New System.Drawing.Size(120, 21)
+        Me.MaxDepthInput.DecimalPlaces = 2
+        Me.MaxDepthInput.Maximum = New Decimal(New Integer() {1000000, 0, 0, 0})
+        Me.MaxDepthInput.Minimum = New Decimal(New Integer() {1000000, 0, 0, -2147483648})
         '
         'ResultsSettlement2ToggleButton
         '
@@ -2634,6 +2647,7 @@ Partial Public Class FRM_Main
         Me.CylinderMethodBox.Name = "CylinderMethodBox"
         Me.CylinderMethodBox.Size = New System.Drawing.Size(120, 21)
         Me.CylinderMethodBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.CylinderMethodBox.Items.AddRange(New Object() {"Cylinder Method 1", "Cylinder Method 2", "Cylinder Method 3", "Cylinder Method 4", "Cylinder Method 5"})
         '
         'CylinderMethodLabel
         '
@@ -2697,6 +2711,7 @@ Partial Public Class FRM_Main
         Me.CorMethodComboBox.Name = "CorMethodComboBox"
         Me.CorMethodComboBox.Size = New System.Drawing.Size(120, 21)
         Me.CorMethodComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.CorMethodComboBox.Items.AddRange(New Object() {"Cor Method 1", "Cor Method 2", "Cor Method 3", "Cor Method 4"})
         '
         'EditPileButton
         '
@@ -2846,6 +2861,7 @@ Partial Public Class FRM_Main
         Me.BearingFormulaBox.Name = "BearingFormulaBox"
         Me.BearingFormulaBox.Size = New System.Drawing.Size(120, 21)
         Me.BearingFormulaBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.BearingFormulaBox.Items.AddRange(New Object() {"Bearing Formula 1", "Bearing Formula 2", "Bearing Formula 3"})
         '
         'CfTab0ToggleOne
         '
@@ -3012,6 +3028,7 @@ Partial Public Class FRM_Main
         Me.FixityComboBox.Name = "FixityComboBox"
         Me.FixityComboBox.Size = New System.Drawing.Size(120, 21)
         Me.FixityComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.FixityComboBox.Items.AddRange(New Object() {"Fixity 1", "Fixity 2"})
         '
         'NoCyclesRibbonGroup
         '
@@ -3026,6 +3043,7 @@ Partial Public Class FRM_Main
         Me.LateralLoadTypeComboBox.Name = "LateralLoadTypeComboBox"
         Me.LateralLoadTypeComboBox.Size = New System.Drawing.Size(120, 21)
         Me.LateralLoadTypeComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.LateralLoadTypeComboBox.Items.AddRange(New Object() {"Lateral Load Type 1", "Lateral Load Type 2"})
         '
         'LateralNoCyclesTextBox
         '
@@ -3103,6 +3121,7 @@ Partial Public Class FRM_Main
         Me.DrilledPileSideRockComboBox.Name = "DrilledPileSideRockComboBox"
         Me.DrilledPileSideRockComboBox.Size = New System.Drawing.Size(120, 21)
         Me.DrilledPileSideRockComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.DrilledPileSideRockComboBox.Items.AddRange(New Object() {"Drilled Pile Side Rock 1", "Drilled Pile Side Rock 2", "Drilled Pile Side Rock 3"})
         '
         'PileSectionsButton
         '
@@ -3126,6 +3145,7 @@ Partial Public Class FRM_Main
         Me.SptFrictionComboBox.Name = "SptFrictionComboBox"
         Me.SptFrictionComboBox.Size = New System.Drawing.Size(120, 21)
         Me.SptFrictionComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.SptFrictionComboBox.Items.AddRange(New Object() {"Spt Friction 1", "Spt Friction 2", "Spt Friction 3", "Spt Friction 4"})
         '
         'EsoilFromSptCheckBox
         '
@@ -3155,6 +3175,7 @@ Partial Public Class FRM_Main
         Me.SoilEstRqdComboBox.Name = "SoilEstRqdComboBox"
         Me.SoilEstRqdComboBox.Size = New System.Drawing.Size(120, 21)
         Me.SoilEstRqdComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.SoilEstRqdComboBox.Items.AddRange(New Object() {"Soil Est Rqd 1", "Soil Est Rqd 2", "Soil Est Rqd 3"})
         '
         'PySoilSpringsButton
         '
@@ -3225,6 +3246,7 @@ Partial Public Class FRM_Main
         Me.CptSideMethodComboBox.Name = "CptSideMethodComboBox"
         Me.CptSideMethodComboBox.Size = New System.Drawing.Size(120, 21)
         Me.CptSideMethodComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.CptSideMethodComboBox.Items.AddRange(New Object() {"Cpt Side Method 1", "Cpt Side Method 2", "Cpt Side Method 3", "Cpt Side Method 4", "Cpt Side Method 5", "Cpt Side Method 6"})
         '
         'CptLowerSeparator
         '
@@ -3330,6 +3352,7 @@ Partial Public Class FRM_Main
         Me.TipMethodComboBox.Name = "TipMethodComboBox"
         Me.TipMethodComboBox.Size = New System.Drawing.Size(120, 21)
         Me.TipMethodComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.TipMethodComboBox.Items.AddRange(New Object() {"Tip Method 1", "Tip Method 2", "Tip Method 3", "Tip Method 4", "Tip Method 5", "Tip Method 6"})
         '
         'TipAdvancedButton
         '
@@ -3518,11 +3541,17 @@ Partial Public Class FRM_Main
         '
         Me.ViewYInput.Name = "ViewYInput"
         Me.ViewYInput.Size = New System.Drawing.Size(120, 21)
+        Me.ViewYInput.DecimalPlaces = 2
+        Me.ViewYInput.Maximum = New Decimal(New Integer() {1000000, 0, 0, 0})
+        Me.ViewYInput.Minimum = New Decimal(New Integer() {1000000, 0, 0, -2147483648})
         '
         'ViewWidthInput
         '
         Me.ViewWidthInput.Name = "ViewWidthInput"
         Me.ViewWidthInput.Size = New System.Drawing.Size(120, 21)
+        Me.ViewWidthInput.DecimalPlaces = 2
+        Me.ViewWidthInput.Maximum = New Decimal(New Integer() {1000000, 0, 0, 0})
+        Me.ViewWidthInput.Minimum = New Decimal(New Integer() {1000000, 0, 0, -2147483648})
         '
         'PileCap3DButton
         '
@@ -3559,6 +3588,7 @@ Partial Public Class FRM_Main
         Me.HelicalDisturbanceComboBox.Name = "HelicalDisturbanceComboBox"
         Me.HelicalDisturbanceComboBox.Size = New System.Drawing.Size(120, 21)
         Me.HelicalDisturbanceComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.HelicalDisturbanceComboBox.Items.AddRange(New Object() {"Helical Disturbance 1", "Helical Disturbance 2", "Helical Disturbance 3"})
         '
         'ViewRibbonGroup
         '
@@ -3614,6 +3644,9 @@ Partial Public Class FRM_Main
         '
         Me.AyNumericUpDown.Name = "AyNumericUpDown"
         Me.AyNumericUpDown.Size = New System.Drawing.Size(120, 21)
+        Me.AyNumericUpDown.DecimalPlaces = 2
+        Me.AyNumericUpDown.Maximum = New Decimal(New Integer() {1000000, 0, 0, 0})
+        Me.AyNumericUpDown.Minimum = New Decimal(New Integer() {1000000, 0, 0, -2147483648})
         '
         'SpacingLabel
         '
@@ -3631,11 +3664,17 @@ Partial Public Class FRM_Main
         '
         Me.AzNumericUpDown.Name = "AzNumericUpDown"
         Me.AzNumericUpDown.Size = New System.Drawing.Size(120, 21)
+        Me.AzNumericUpDown.DecimalPlaces = 2
+        Me.AzNumericUpDown.Maximum = New Decimal(New Integer() {1000000, 0, 0, 0})
+        Me.AzNumericUpDown.Minimum = New Decimal(New Integer() {1000000, 0, 0, -2147483648})
         '
         'AxNumericUpDown
         '
         Me.AxNumericUpDown.Name = "AxNumericUpDown"
         Me.AxNumericUpDown.Size = New System.Drawing.Size(120, 21)
+        Me.AxNumericUpDown.DecimalPlaces = 2
+        Me.AxNumericUpDown.Maximum = New Decimal(New Integer() {1000000, 0, 0, 0})
+        Me.AxNumericUpDown.Minimum = New Decimal(New Integer() {1000000, 0, 0, -2147483648})
         '
         'DampingLabel
         '
@@ -3714,6 +3753,7 @@ Partial Public Class FRM_Main
         Me.RiskMethodComboBox.Name = "RiskMethodComboBox"
         Me.RiskMethodComboBox.Size = New System.Drawing.Size(120, 21)
         Me.RiskMethodComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.RiskMethodComboBox.Items.AddRange(New Object() {"Risk Method 1", "Risk Method 2"})
         '
         'RiskSettingsButton
         '
@@ -3919,6 +3959,7 @@ Partial Public Class FRM_Main
         Me.LimitShaftBox.Name = "LimitShaftBox"
         Me.LimitShaftBox.Size = New System.Drawing.Size(120, 21)
         Me.LimitShaftBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.LimitShaftBox.Items.AddRange(New Object() {"Limit Shaft 1", "Limit Shaft 2"})
         '
         'ScodesGenEur07Button2
         '
@@ -4782,12 +4823,14 @@ Partial Public Class FRM_Main
         Me.MomentXXComboBox.Name = "MomentXXComboBox"
         Me.MomentXXComboBox.Size = New System.Drawing.Size(170, 21)
         Me.MomentXXComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.MomentXXComboBox.Items.AddRange(New Object() {"Moment XX 1", "Moment XX 2", "Moment XX 3"})
         '
         'MomentYYComboBox
         '
         Me.MomentYYComboBox.Name = "MomentYYComboBox"
         Me.MomentYYComboBox.Size = New System.Drawing.Size(170, 21)
         Me.MomentYYComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.MomentYYComboBox.Items.AddRange(New Object() {"Moment YY 1", "Moment YY 2", "Moment YY 3"})
         '
         'TorqueMethodAdvancedToggle
         '
@@ -4930,7 +4973,7 @@ Partial Public Class FRM_Main
         Me.DistrurbFactors2SplitButton.Size = New System.Drawing.Size(170, 24)
         Me.DistrurbFactors2SplitButton.Text = "Distrurb Factors 2"
         Me.DistrurbFactors2SplitButton.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
-        Me.DistrurbFactors2SplitButton.Popup = Me.SectionPopupMenu
+        Me.DistrurbFactors2SplitButton.Popup = Me.MainPopupMenu
         '
         'SectionPopupMenu
         '
@@ -5095,7 +5138,6 @@ Partial Public Class FRM_Main
         Me.AiChatSplitButton.Size = New System.Drawing.Size(170, 24)
         Me.AiChatSplitButton.Text = "Ai Chat"
         Me.AiChatSplitButton.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
-        Me.AiChatSplitButton.Popup = Me.MainPopupMenu
         '
         'TexasConeFrictionToggle
         '
