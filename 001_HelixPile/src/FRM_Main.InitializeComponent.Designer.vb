@@ -3379,14 +3379,14 @@ Partial Public Class FRM_Main
         Me.DeepModeToggle0.Name = "DeepModeToggle0"
         Me.DeepModeToggle0.Size = New System.Drawing.Size(120, 24)
         Me.DeepModeToggle0.Text = "Deep Mode 0"
-        Me.DeepModeToggle0.Tag = "0"
+        Me.DeepModeToggle0.Tag = 0
         '
         'DeepModeToggle1
         '
         Me.DeepModeToggle1.Name = "DeepModeToggle1"
         Me.DeepModeToggle1.Size = New System.Drawing.Size(120, 24)
         Me.DeepModeToggle1.Text = "Deep Mode 1"
-        Me.DeepModeToggle1.Tag = "1"
+        Me.DeepModeToggle1.Tag = 1
         '
         'EditRibbonGroup
         '
@@ -3772,24 +3772,28 @@ Partial Public Class FRM_Main
         Me.ExposureNonToggle1.Name = "ExposureNonToggle1"
         Me.ExposureNonToggle1.Size = New System.Drawing.Size(120, 24)
         Me.ExposureNonToggle1.Text = "Exposure Non 1"
+        Me.ExposureNonToggle1.Tag = 0
         '
         'ExposureNonToggle2
         '
         Me.ExposureNonToggle2.Name = "ExposureNonToggle2"
         Me.ExposureNonToggle2.Size = New System.Drawing.Size(120, 24)
         Me.ExposureNonToggle2.Text = "Exposure Non 2"
+        Me.ExposureNonToggle2.Tag = 1
         '
         'ExposureNonToggle3
         '
         Me.ExposureNonToggle3.Name = "ExposureNonToggle3"
         Me.ExposureNonToggle3.Size = New System.Drawing.Size(120, 24)
         Me.ExposureNonToggle3.Text = "Exposure Non 3"
+        Me.ExposureNonToggle3.Tag = 2
         '
         'ExposureNonToggle4
         '
         Me.ExposureNonToggle4.Name = "ExposureNonToggle4"
         Me.ExposureNonToggle4.Size = New System.Drawing.Size(120, 24)
         Me.ExposureNonToggle4.Text = "Exposure Non 4"
+        Me.ExposureNonToggle4.Tag = 3
         '
         'ViewDropDown2
         '
@@ -4418,6 +4422,7 @@ Partial Public Class FRM_Main
         Me.SettleDefaultToggle.Size = New System.Drawing.Size(170, 24)
         Me.SettleDefaultToggle.Text = "Settle Default"
         Me.SettleDefaultToggle.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.SettleDefaultToggle.Tag = 0
         '
         'SettleDefaultAltToggle
         '
@@ -4436,6 +4441,7 @@ Partial Public Class FRM_Main
         Me.AdvancedMethodToggle.Size = New System.Drawing.Size(170, 24)
         Me.AdvancedMethodToggle.Text = "Advanced Method"
         Me.AdvancedMethodToggle.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.AdvancedMethodToggle.Tag = 0
         '
         'AdvancedMethodAltToggle
         '
@@ -4443,6 +4449,7 @@ Partial Public Class FRM_Main
         Me.AdvancedMethodAltToggle.Size = New System.Drawing.Size(170, 24)
         Me.AdvancedMethodAltToggle.Text = "Advanced Method Alt"
         Me.AdvancedMethodAltToggle.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.AdvancedMethodAltToggle.Tag = 1
         '
         'DownDragPopupMenu
         '
@@ -4454,6 +4461,7 @@ Partial Public Class FRM_Main
         Me.DdragMethodToggle.Size = New System.Drawing.Size(170, 24)
         Me.DdragMethodToggle.Text = "Ddrag Method"
         Me.DdragMethodToggle.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.DdragMethodToggle.Tag = 0
         '
         'DdragMethodAltToggle
         '
@@ -4461,6 +4469,7 @@ Partial Public Class FRM_Main
         Me.DdragMethodAltToggle.Size = New System.Drawing.Size(170, 24)
         Me.DdragMethodAltToggle.Text = "Ddrag Method Alt"
         Me.DdragMethodAltToggle.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.DdragMethodAltToggle.Tag = 1
         '
         'DdragMethodThirdToggle
         '
@@ -4468,6 +4477,7 @@ Partial Public Class FRM_Main
         Me.DdragMethodThirdToggle.Size = New System.Drawing.Size(170, 24)
         Me.DdragMethodThirdToggle.Text = "Ddrag Method Third"
         Me.DdragMethodThirdToggle.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.DdragMethodThirdToggle.Tag = 2
         '
         'LatAnalysisTypeMenu
         '
@@ -4849,6 +4859,7 @@ Partial Public Class FRM_Main
         Me.DcpIgnoreToggle.Size = New System.Drawing.Size(170, 24)
         Me.DcpIgnoreToggle.Text = "Dcp Ignore"
         Me.DcpIgnoreToggle.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.DcpIgnoreToggle.Tag = 0
         '
         'DcpIgnoreSecondToggle
         '
@@ -4856,6 +4867,7 @@ Partial Public Class FRM_Main
         Me.DcpIgnoreSecondToggle.Size = New System.Drawing.Size(170, 24)
         Me.DcpIgnoreSecondToggle.Text = "Dcp Ignore Second"
         Me.DcpIgnoreSecondToggle.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.DcpIgnoreSecondToggle.Tag = 1
         '
         'ScodesGenFifthButton
         '
