@@ -71,7 +71,7 @@ Partial Public Class CptForm
 
     End Sub
 
-    Private Sub DGR_CellValidating(sender As Object, e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles DGR.CellValidating
+    Private Sub DGR_CellValidating(sender As Object, e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles ResultsGrid.CellValidating
         Dim col As Double
         Dim newCellValue As Double = Double.NaN
         Dim columnIndex As Integer = e.ColumnIndex

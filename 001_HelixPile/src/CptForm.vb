@@ -142,13 +142,13 @@ Partial Public Class CptForm
         Dim rb = Me.BoringList.SelectedIndex
         _cptRecords(rb).CoordinateY = a.Text
     End Sub
-    Private Sub TXTWaterDepth_Validated(ByVal a As Object, ByVal b As System.EventArgs) Handles btm.Validated
+    Private Sub TXTWaterDepth_Validated(ByVal a As Object, ByVal b As System.EventArgs) Handles WaterDepthTextBox.Validated
         ErrorProvider.SetError(a, "")
         Dim Name As String = a.Text
         Dim rb = Me.BoringList.SelectedIndex
         _cptRecords(rb).WaterDepth = CDbl(a.Text)
     End Sub
-    Private Sub TXTWaterDepth_Validating(ByVal a As Object, ByVal b As System.ComponentModel.CancelEventArgs) Handles btm.Validating
+    Private Sub TXTWaterDepth_Validating(ByVal a As Object, ByVal b As System.ComponentModel.CancelEventArgs) Handles WaterDepthTextBox.Validating
         Dim v As Double
         Try
             AppState.ValidateNumber(a)
@@ -166,7 +166,7 @@ Partial Public Class CptForm
             ErrorProvider.SetError(a, ex.Message)
         End Try
     End Sub
-    Private Sub TXTtestDepth_Validated(ByVal a As Object, ByVal b As System.EventArgs) Handles btl.Validated
+    Private Sub TXTtestDepth_Validated(ByVal a As Object, ByVal b As System.EventArgs) Handles TestDepthTextBox.Validated
         ErrorProvider.SetError(a, "")
         Dim Name As String = a.Text
         Dim rb = Me.BoringList.SelectedIndex

@@ -10,14 +10,14 @@ Partial Public Class FRM_Helical
 #Region "Basic Properties"
 
 
-    Private Sub TXT_A_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles khg.Validated
+    Private Sub TXT_A_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PipeNameBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim ix As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
         _sections(pix).CrossSectionArea = CDbl(sender.Text)
     End Sub
 
-    Private Sub TXT_A_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles khg.Validating, kly.Validating
+    Private Sub TXT_A_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles PipeNameBox.Validating, PerTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception
@@ -26,7 +26,7 @@ Partial Public Class FRM_Helical
         End Try
     End Sub
 
-    Private Sub TXT_Dp_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles khv.Validated
+    Private Sub TXT_Dp_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles DpBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
@@ -43,7 +43,7 @@ Partial Public Class FRM_Helical
             End If
         End If
     End Sub
-    Private Sub TXT_PER_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kly.Validated
+    Private Sub TXT_PER_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PerTextBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
@@ -51,7 +51,7 @@ Partial Public Class FRM_Helical
         _sections(pix).PerimeterUser = CDbl(sender.Text)
     End Sub
 
-    Private Sub TXT_Dp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles khv.Validating
+    Private Sub TXT_Dp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles DpBox.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception
@@ -60,7 +60,7 @@ Partial Public Class FRM_Helical
         End Try
     End Sub
 
-    Private Sub TXT_tp_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles khs.Validated
+    Private Sub TXT_tp_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TpBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
@@ -74,7 +74,7 @@ Partial Public Class FRM_Helical
             End If
         End If
     End Sub
-    Private Sub TXT_tp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles khs.Validating
+    Private Sub TXT_tp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TpBox.Validating
         Try
             Dim pix As Integer = SectionList.SelectedIndex
             ValidateNumber(sender, 0.0, BinaryResources.GetDouble(17) * _sections(pix).PipeDiameter, GeneralInfo.d)
@@ -84,7 +84,7 @@ Partial Public Class FRM_Helical
         End Try
     End Sub
 
-    Private Sub TXT_Apipe_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles khg.Validated
+    Private Sub TXT_Apipe_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PipeNameBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
@@ -95,7 +95,7 @@ Partial Public Class FRM_Helical
                                              "Do you want to proceed?", MsgBoxStyle.YesNo, "WARNING")
         End If
     End Sub
-    Private Sub TXT_Apipe_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles khg.Validating
+    Private Sub TXT_Apipe_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles PipeNameBox.Validating
         Try
             Dim pix As Integer = SectionList.SelectedIndex
             ValidatePositiveNumber(sender)
@@ -105,7 +105,7 @@ Partial Public Class FRM_Helical
         End Try
     End Sub
 
-    Private Sub TXT_Ixx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kia.Validated
+    Private Sub TXT_Ixx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ValueBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
@@ -116,8 +116,8 @@ Partial Public Class FRM_Helical
                                              "Do you want to proceed?", MsgBoxStyle.YesNo, "WARNING")
         End If
     End Sub
-    Private Sub TXT_Ixx_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles kia.Validating, khi.Validating, khx.Validating,
-                                                                                                               kid.Validating, kig.Validating, kij.Validating, kmd.Validating
+    Private Sub TXT_Ixx_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ValueBox.Validating, TubeNameBox.Validating, RBox.Validating,
+                                                                                                               SxBox.Validating, ZxBox.Validating, JBox.Validating, IxxTextBox.Validating
         Try
             Dim pix As Integer = SectionList.SelectedIndex
             ValidatePositiveNumber(sender)
@@ -126,40 +126,40 @@ Partial Public Class FRM_Helical
             ValidationErrors.SetError(CType(sender, Control), ex.Message)
         End Try
     End Sub
-    Private Sub TXT_Sxx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kid.Validated
+    Private Sub TXT_Sxx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles SxBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
         _sections(pix).SectionModulusX = CDbl(sender.Text)
     End Sub
 
-    Private Sub TXT_Sxy_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kmd.Validated
+    Private Sub TXT_Sxy_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles IxxTextBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
         _sections(pix).ElasticModulusXY = CDbl(sender.Text)
     End Sub
-    Private Sub TXT_eFREE_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles khi.Validated
+    Private Sub TXT_eFREE_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TubeNameBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
         _sections(pix).ElasticModulus = CDbl(sender.Text)
     End Sub
 
-    Private Sub TXT_eC_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles klo.Validated
+    Private Sub TXT_eC_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ECTextBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
         _sections(pix).ConcreteModulus = CDbl(sender.Text)
     End Sub
 
-    Private Sub TXT_Zxx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kig.Validated
+    Private Sub TXT_Zxx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ZxBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
         _sections(pix).PlasticModulusX = CDbl(sender.Text)
     End Sub
-    Private Sub TXT_J_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kij.Validated
+    Private Sub TXT_J_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles JBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
@@ -170,14 +170,14 @@ Partial Public Class FRM_Helical
                                              "Do you want to proceed?", MsgBoxStyle.YesNo, "WARNING")
         End If
     End Sub
-    Private Sub TXT_r_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles khx.Validated
+    Private Sub TXT_r_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
         _sections(pix).RadiusOfGyration = CDbl(sender.Text)
     End Sub
 
-    Private Sub TXT_Telastic_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kim.Validated
+    Private Sub TXT_Telastic_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TelasticBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
@@ -185,7 +185,7 @@ Partial Public Class FRM_Helical
         _sections(pix).YieldTorque = CDbl(sender.Text)
     End Sub
 
-    Private Sub TXT_Ty_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles kim.Validating, kip.Validating
+    Private Sub TXT_Ty_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TelasticBox.Validating, TplasticBox.Validating
         Try
             Dim pix As Integer = SectionList.SelectedIndex
             ValidatePositiveNumber(sender)
@@ -195,21 +195,21 @@ Partial Public Class FRM_Helical
         End Try
     End Sub
 
-    Private Sub TXT_Tplastic_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kip.Validated
+    Private Sub TXT_Tplastic_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TplasticBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
         Dim ol As Double = _sections(pix).Tplastic
         _sections(pix).Tplastic = CDbl(sender.Text)
     End Sub
-    Private Sub TXT_Qtension_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kiu.Validated
+    Private Sub TXT_Qtension_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles QtensionBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
         Dim ol As Double = _sections(pix).ShaftCapacity
         _sections(pix).ShaftCapacity = CDbl(sender.Text)
     End Sub
-    Private Sub TXT_Qshaft_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles kiu.Validating, kje.Validating, kki.Validating, klu.Validating
+    Private Sub TXT_Qshaft_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles QtensionBox.Validating, QsBox.Validating, ShaftBox.Validating, ShaftTextBox.Validating
         Try
             Dim pix As Integer = SectionList.SelectedIndex
             ValidatePositiveNumber(sender)
@@ -219,14 +219,14 @@ Partial Public Class FRM_Helical
         End Try
     End Sub
 
-    Private Sub TXT_Qs_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kje.Validated
+    Private Sub TXT_Qs_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles QsBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
         _sections(pix).Helices(_pointIndex).Qs = CDbl(sender.Text)
     End Sub
 
-    Private Sub TXT_Qut_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kki.Validated
+    Private Sub TXT_Qut_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShaftBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex
@@ -234,7 +234,7 @@ Partial Public Class FRM_Helical
         _sections(pix).TipCapacity = CDbl(sender.Text)
     End Sub
 
-    Private Sub TXT_QyMechanical_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles klu.Validated
+    Private Sub TXT_QyMechanical_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShaftTextBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim l As String = sender.Text
         Dim pix As Integer = SectionList.SelectedIndex

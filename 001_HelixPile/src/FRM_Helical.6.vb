@@ -87,7 +87,7 @@ Partial Public Class FRM_Helical
         Me.Hide()
 
     End Sub
-    Private Sub BTNCancel_Click(sender As Object, e As System.EventArgs) Handles CancelDialogButton.Click
+    Private Sub BTNCancel_Click(sender As Object, e As System.EventArgs) Handles CancelButton.Click
 
         GetValues = False
 
@@ -338,7 +338,7 @@ Partial Public Class FRM_Helical
         End Try
         UpdateDGV(Me._sections(_currentAnchorIndex))
     End Sub
-    Private Sub BTN_DelPlate_Click(sender As Object, e As System.EventArgs) Handles DeletePlateButton.Click
+    Private Sub BTN_DelPlate_Click(sender As Object, e As System.EventArgs) Handles DelPlateButton.Click
         Try
             Dim K As Integer = PlatesGrid.CurrentRow.Index
             Dim i As Integer
@@ -357,7 +357,7 @@ Partial Public Class FRM_Helical
         End Try
         UpdateDGV(Me._sections(_currentAnchorIndex))
     End Sub
-    Private Sub BTN_KT_EST_Click(sender As Object, e As System.EventArgs) Handles EstimateKtButton.Click
+    Private Sub BTN_KT_EST_Click(sender As Object, e As System.EventArgs) Handles EstButton.Click
 
 
         Dim X As Integer
@@ -373,7 +373,7 @@ Partial Public Class FRM_Helical
 
     End Sub
 
-    Private Sub InchKt10ftToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles KtMenuItem1.Click, KtMenuItem2.Click, KtMenuItem3.Click, KtMenuItem4.Click, KtMenuItem5.Click, KtMenuItem6.Click, KtMenuItem7.Click, KtMenuItem8.Click
+    Private Sub InchKt10ftToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles InchKt10ftMenuItem.Click, KtMenuItem2.Click, KtMenuItem3.Click, KtMenuItem4.Click, KtMenuItem5.Click, KtMenuItem6.Click, KtMenuItem7.Click, KtMenuItem8.Click
         _currentAnchorIndex = SectionList.SelectedIndex
 
         Try

@@ -3,7 +3,7 @@ Partial Public Class FRM_Helical
 
 
     'db
-    Private Sub BTN_DataBaseSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles kle.Click
+    Private Sub BTN_DataBaseSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DataBaseSaveButton.Click
 
         Dim ProgramDBDirectory As String = AppState.ProjectFolder & "\Helicals"
         Dim SaveFileDialog1 As New System.Windows.Forms.SaveFileDialog()
@@ -35,7 +35,7 @@ Partial Public Class FRM_Helical
 
     End Sub
 
-    Private Sub BTN_DataBase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles klf.Click
+    Private Sub BTN_DataBase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DataBaseButton.Click
 
         Dim ProgramDBDirectory As String = AppState.ProjectFolder & "\Helicals"
         Dim OpenFileDialog1 As New System.Windows.Forms.OpenFileDialog()
@@ -126,7 +126,7 @@ Partial Public Class FRM_Helical
 
     End Sub
 
-    Private Sub BTN_Save_ALL_ToDatabase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles klq.Click
+    Private Sub BTN_Save_ALL_ToDatabase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveAllButton.Click
 
         Dim ProgramDBDirectory As String = AppState.ProjectFolder & "\Helicals"
         Dim FolderBrowserDialog1 As New System.Windows.Forms.FolderBrowserDialog
@@ -196,7 +196,7 @@ Partial Public Class FRM_Helical
         End If
 
     End Sub
-    Private Sub BTN_CHANCE_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles kmg.Click
+    Private Sub BTN_CHANCE_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChanceButton.Click
 
         Dim manufacturer As String = "Χειρικοί Ορισμοί"
         OpenStandardManufacturer(manufacturer)
@@ -217,7 +217,7 @@ Partial Public Class FRM_Helical
     End Sub
 
     'McClean
-    Private Sub BTN_McClean_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles kor.Click
+    Private Sub BTN_McClean_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles McCleanButton.Click
 
         Dim manufacturer As String = "McClean"
         OpenStandardManufacturer(manufacturer)
@@ -225,7 +225,7 @@ Partial Public Class FRM_Helical
     End Sub
 
     'pipe properties
-    Private Sub TXT_PIPE_Dp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles kna.Validating
+    Private Sub TXT_PIPE_Dp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles DpPipeTextBox.Validating
 
         Dim Value As Double
         Try
@@ -236,7 +236,7 @@ Partial Public Class FRM_Helical
         End Try
 
     End Sub
-    Private Sub TXT_PIPE_Dp_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kna.Validated
+    Private Sub TXT_PIPE_Dp_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles DpPipeTextBox.Validated
 
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
@@ -257,7 +257,7 @@ Partial Public Class FRM_Helical
         End If
 
     End Sub
-    Private Sub TXT_PIPE_tp_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kmx.Validated
+    Private Sub TXT_PIPE_tp_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TopPipeTextBox.Validated
 
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
@@ -275,7 +275,7 @@ Partial Public Class FRM_Helical
         End If
 
     End Sub
-    Private Sub TXT_PIPE_tp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles kmx.Validating
+    Private Sub TXT_PIPE_tp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TopPipeTextBox.Validating
 
         Dim Value As Double
         Try
@@ -287,7 +287,7 @@ Partial Public Class FRM_Helical
         End Try
 
     End Sub
-    Private Sub TXT_PIPE_Ap_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kne.Validated
+    Private Sub TXT_PIPE_Ap_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ApPipeTextBox.Validated
 
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
@@ -296,7 +296,7 @@ Partial Public Class FRM_Helical
         _sections(ind).ExternalPipe.CrossSectionArea = sender.Text
 
     End Sub
-    Private Sub TXT_PIPE_Ap_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles kne.Validating
+    Private Sub TXT_PIPE_Ap_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ApPipeTextBox.Validating
 
         Dim Value As Double
         Try
@@ -309,14 +309,14 @@ Partial Public Class FRM_Helical
         End Try
 
     End Sub
-    Private Sub TXT_PIPE_Ixx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kms.Validated
+    Private Sub TXT_PIPE_Ixx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PipeIxxTextBox.Validated
 
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim ind As Int32 = Me.SectionList.SelectedIndex
         _sections(ind).ExternalPipe.MomentOfInertia = sender.Text
 
     End Sub
-    Private Sub TXT_PIPE_Ixx_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles kms.Validating
+    Private Sub TXT_PIPE_Ixx_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles PipeIxxTextBox.Validating
 
         Dim Value As Double
         Try
@@ -329,7 +329,7 @@ Partial Public Class FRM_Helical
         End Try
 
     End Sub
-    Private Sub TXT_PIPE_Sxx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kmv.Validated
+    Private Sub TXT_PIPE_Sxx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PipeSxxTextBox.Validated
 
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
@@ -337,7 +337,7 @@ Partial Public Class FRM_Helical
         _sections(ind).ExternalPipe.SectionModulusX = sender.Text
 
     End Sub
-    Private Sub TXT_PIPE_Zxx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kmm.Validated
+    Private Sub TXT_PIPE_Zxx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PipeZxxTextBox.Validated
 
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name
@@ -345,7 +345,7 @@ Partial Public Class FRM_Helical
         _sections(ind).ExternalPipe.PlasticModulusX = sender.Text
 
     End Sub
-    Private Sub TXT_PIPE_J_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles kni.Validated
+    Private Sub TXT_PIPE_J_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles JPipeTextBox.Validated
 
         Me.ValidationErrors.SetError(CType(sender, Control), "")
         Dim tmp1 As String = sender.Name

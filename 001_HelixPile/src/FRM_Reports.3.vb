@@ -144,7 +144,7 @@ Partial Public Class FRM_Reports
 
     End Sub
 
-    Private Sub btDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btDelete.Click
+    Private Sub btDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles DeleteTemplateButton.Click
         If Not SectionListBox.SelectedItem Is Nothing Then
             Dim sel As Integer = SectionListBox.SelectedIndex
             Dim item As Object = SectionListBox.SelectedItem
@@ -196,7 +196,7 @@ Partial Public Class FRM_Reports
         End If
     End Sub
 
-    Private Sub BTN_Drag_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BTN_Drag.Click
+    Private Sub BTN_Drag_Click(ByVal sender As Object, ByVal e As EventArgs) Handles DragButton.Click
         Try
             Dim sourceNode As TreeNode = ReportTree.SelectedNode
             If Not sourceNode Is Nothing Then
@@ -394,7 +394,7 @@ Partial Public Class FRM_Reports
 
     Dim _selectedIndex As Integer = 0
 
-    Private Sub grNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles grNew.Click
+    Private Sub grNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles NewGraphButton.Click
         If template.stageGraphs Is Nothing Then
             ReDim template.stageGraphs(0)
         Else
@@ -410,7 +410,7 @@ Partial Public Class FRM_Reports
         updateStageGraphs()
     End Sub
 
-    Private Sub grDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles grDelete.Click
+    Private Sub grDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles DeleteGraphButton.Click
         Dim i As Integer = StageGraphList.SelectedIndex
 
         Dim j As Integer

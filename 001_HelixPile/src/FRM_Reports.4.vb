@@ -154,40 +154,40 @@ Partial Public Class FRM_Reports
         Return bOK
     End Function
 
-    Private Sub btnBrowseLogo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnBrowseLogo.Click
+    Private Sub btnBrowseLogo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BrowseLogoButton.Click
         selectReportLogo(LogoPathBox.Text, ReportModule.LogoImage)
         imgReportLogo.Image = Image.FromHbitmap(ReportModule.LogoImage.GetHbitmap)
 
         template.logoFile = LogoPathBox.Text
     End Sub
-    Private Sub chkBldWallDetails_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkBldGeneralWallDetails.Click, chkBldGeneralWallDetails.CheckedChanged
+    Private Sub chkBldWallDetails_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles WallDetailsCheckBox.Click, WallDetailsCheckBox.CheckedChanged
         If Not template Is Nothing Then
             template.showBldGeneralWallDetails = CType(sender, Elegant.Ui.CheckBox).Checked
         End If
     End Sub
-    Private Sub chkBldFloorDetails_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkBldFloorDetails.Click, chkBldFloorDetails.CheckedChanged
+    Private Sub chkBldFloorDetails_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles FloorDetailsCheckBox.Click, FloorDetailsCheckBox.CheckedChanged
         If Not template Is Nothing Then
             template.showBldFloorDetails = CType(sender, Elegant.Ui.CheckBox).Checked
         End If
     End Sub
-    Private Sub chkBldColumnDetails_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkBldColumnDetails.Click, chkBldColumnDetails.CheckedChanged
+    Private Sub chkBldColumnDetails_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ColumnDetailsCheckBox.Click, ColumnDetailsCheckBox.CheckedChanged
         If Not template Is Nothing Then
             template.showBldColumnDetails = CType(sender, Elegant.Ui.CheckBox).Checked
         End If
     End Sub
-    Private Sub chkBldFootingDetails_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkBldFootingDetails.Click, chkBldFootingDetails.CheckedChanged
+    Private Sub chkBldFootingDetails_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles FootingDetailsCheckBox.Click, FootingDetailsCheckBox.CheckedChanged
         If Not template Is Nothing Then
             template.showBldFootingDetails = CType(sender, Elegant.Ui.CheckBox).Checked
         End If
     End Sub
-    Private Sub chkBldWallDetails_CheckedChanged_1(ByVal sender As Object, ByVal e As EventArgs) Handles chkBldWallDetails.Click, chkBldWallDetails.CheckedChanged
+    Private Sub chkBldWallDetails_CheckedChanged_1(ByVal sender As Object, ByVal e As EventArgs) Handles SecondWallDetailsCheckBox.Click, SecondWallDetailsCheckBox.CheckedChanged
         If Not template Is Nothing Then
             template.showBldWallDetails = CType(sender, Elegant.Ui.CheckBox).Checked
         End If
     End Sub
 
 
-    Private Sub btnSelAll_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSelAll.Click
+    Private Sub btnSelAll_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SelectAllButton.Click
         For Each node1 As TreeNode In ModelTree.Nodes
             Dim element As ModelElement = node1.Tag
             If element.stage = -1 Then
@@ -201,7 +201,7 @@ Partial Public Class FRM_Reports
             End If
         Next
     End Sub
-    Private Sub btnSelNot_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSelNot.Click
+    Private Sub btnSelNot_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SelectNotButton.Click
         For Each node1 As TreeNode In ModelTree.Nodes
             Dim element As ModelElement = node1.Tag
             If element.stage = -1 Then
@@ -244,16 +244,16 @@ Partial Public Class FRM_Reports
     End Sub
 
 
-    Private Sub btnErase_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnErase.Click
+    Private Sub btnErase_Click(ByVal sender As Object, ByVal e As EventArgs) Handles EraseButton.Click
         removeSelectedSections()
     End Sub
 
-    Private Sub btnSelAllV_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSelAllV.Click
+    Private Sub btnSelAllV_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SelectAllVisibleButton.Click
         For i As Integer = 0 To SectionListBox.Items.Count - 1
             SectionListBox.SetSelected(i, True)
         Next
     End Sub
-    Private Sub btnSelNotV_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSelNotV.Click
+    Private Sub btnSelNotV_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SelectNotVisibleButton.Click
         For i As Integer = 0 To SectionListBox.Items.Count - 1
             SectionListBox.SetSelected(i, False)
         Next
@@ -270,7 +270,7 @@ Partial Public Class FRM_Reports
     End Sub
 
 
-    Private Sub chkStageCurves_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkStageCurves.SelectedIndexChanged
+    Private Sub chkStageCurves_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles StageCurvesCheckedList.SelectedIndexChanged
     End Sub
 End Class
 

@@ -487,13 +487,13 @@ Partial Public Class FRM_SeismicNew
 
     End Sub
 
-    Private Sub RBTN_Cancel_Click(sender As Object, e As EventArgs) Handles CancelDialogButton.Click
+    Private Sub RBTN_Cancel_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
         Me.Hide()
     End Sub
 
 #Region " BuildingsCat1ToolStripMenuItem "
 
-    Private Sub BuildingsCat1ToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles BuildingCategory1MenuItem.Click, BuildingCategory2MenuItem.Click, BuildingCategory3MenuItem.Click, BuildingCategory4MenuItem.Click, BuildingCategory5MenuItem.Click
+    Private Sub BuildingsCat1ToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles BuildingsCat1Item.Click, BuildingsCat2Item.Click, BuildingsCat3Item.Click, BuildingsCat4Item.Click, BuildingsCat5Item.Click
         Dim Kter As Double
 
         Try

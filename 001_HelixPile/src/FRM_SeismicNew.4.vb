@@ -11,7 +11,7 @@ Partial Public Class FRM_SeismicNew
 
         End Try
     End Sub
-    Private Sub SETR_To1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SetRToOneMenuItem.Click
+    Private Sub SETR_To1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SetRTo1Item.Click
         Try
             Dim re0 As Double = 1
             Me.OutputBox.Text = re0
@@ -19,7 +19,7 @@ Partial Public Class FRM_SeismicNew
 
         End Try
     End Sub
-    Private Sub SETR_AdmitableDX1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SetRAdmissibleDxMenuItem.Click
+    Private Sub SETR_AdmitableDX1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SetRAdmitableItem.Click
         Dim re As Double = 0
         Try
             Dim Abase As Double, R As Double, em As Double, Ti As Double
@@ -49,7 +49,7 @@ Partial Public Class FRM_SeismicNew
         End Try
     End Sub
 
-    Private Sub SetR_AdmitableDX_EQ_Click(sender As Object, e As EventArgs) Handles SetRAdmissibleDxEqMenuItem.Click 'Factor Reductie( CALCUL)
+    Private Sub SetR_AdmitableDX_EQ_Click(sender As Object, e As EventArgs) Handles SetRAdmitableEqItem.Click 'Factor Reductie( CALCUL)
         Dim Abase As Double, gI As Double, Sd As Double, R As Double, STruct_Waste As Double, DXadm As Double
         Dim Message As String
         Dim Indice As Integer
@@ -90,7 +90,7 @@ Partial Public Class FRM_SeismicNew
         End Try
     End Sub
 
-    Private Sub BTN_EQ_R_Click(ByVal sender As Object, ByVal e As EventArgs) Handles EqRButton.Click '-------------------Factor reductie Rmax( INTRODUCERE )
+    Private Sub BTN_EQ_R_Click(ByVal sender As Object, ByVal e As EventArgs) Handles EqRightButton.Click '-------------------Factor reductie Rmax( INTRODUCERE )
 
         Dim di As Drawing.Point
         Try
@@ -120,7 +120,7 @@ Partial Public Class FRM_SeismicNew
 
         End Try
     End Sub
-    Private Sub Zone1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ZoneMenuItem1.Click, ZoneMenuItem2.Click, ZoneMenuItem3.Click, ZoneMenuItem4.Click, ZoneMenuItem5.Click
+    Private Sub Zone1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Zone1Item.Click, Zone2Item.Click, Zone3Item.Click, Zone4Item.Click, Zone1MenuItem.Click
         Try
             Dim Fact As Double = CDbl(sender.Tag)
             Me.BaseValueBox.Text = Fact
@@ -129,7 +129,7 @@ Partial Public Class FRM_SeismicNew
         End Try
     End Sub
 
-    Private Sub BTN_aBase_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ABaseButton.Click 'ABASE (INTRODUCERE )
+    Private Sub BTN_aBase_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BaseButton.Click 'ABASE (INTRODUCERE )
         Dim di As Drawing.Point
         Try
             di.X = Me.AnchorGroup.Location.X + Me.ColumnGroupInner.Location.X + sender.Location.X + sender.Width + 15
@@ -165,7 +165,7 @@ Partial Public Class FRM_SeismicNew
     End Sub
 
 
-    Private Sub Vmax_Rock_Click(ByVal sender As Object, ByVal e As EventArgs) Handles VmaxRockMenuItem1.Click, VmaxRockMenuItem2.Click 'VMax  & Amax [Rock var2]
+    Private Sub Vmax_Rock_Click(ByVal sender As Object, ByVal e As EventArgs) Handles VmaxRockItem.Click, VmaxOtherItem.Click 'VMax  & Amax [Rock var2]
         '  a = Ton = 0.9-1.1 , Medium = 0.7-0.9, Hard = 0.5-0.7, Very Hard = 0.4-0.6. 
         Try
             Dim Fact As Double = CDbl(sender.Tag)

@@ -186,7 +186,7 @@ Partial Public Class FRM_SeismicNew
         End Try
     End Sub
 
-    Private Sub S_TopoA_Click(sender As Object, e As EventArgs) Handles TOPO_1.Click, TOPO_2.Click, TOPO_3.Click, TOPO_4.Click
+    Private Sub S_TopoA_Click(sender As Object, e As EventArgs) Handles TopoAItemOne.Click, TopoAItemTwo.Click, TopoAItemThree.Click, TopoAItemFour.Click
         Try
 
             Dim topoValue As Double

@@ -3,7 +3,7 @@ Imports System.ComponentModel
 Partial Public Class FRM_SeismicNew
     Inherits Form
 
-    Private Sub BTN_R_DM08_ITA_Calc_Clicked(a As Object, b As EventArgs) Handles BTN_R_DM08_ITA_Calc.Click
+    Private Sub BTN_R_DM08_ITA_Calc_Clicked(a As Object, b As EventArgs) Handles R_DM08CalcButton.Click
         Dim PlastIndex As Double
         Dim LiqLimit As Double
         Dim FSLS As Double
@@ -317,7 +317,7 @@ Partial Public Class FRM_SeismicNew
         CustomPanel.Visible = UseCustomTrapezoidCheckBox.Checked
     End Sub
 
-    Private Sub TXT_EQ_TopTrap_Validated(a As Object, b As EventArgs) Handles TXT_EQ_TopTrap.Validated
+    Private Sub TXT_EQ_TopTrap_Validated(a As Object, b As EventArgs) Handles TopTrapTextBox.Validated
         ' If all conditions have been met, clear the ErrorProvider of errors. 
         ValidationProvider.SetError(a, "")
     End Sub

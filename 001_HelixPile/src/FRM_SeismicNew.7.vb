@@ -3,7 +3,7 @@ Imports System.ComponentModel
 Partial Public Class FRM_SeismicNew
     Inherits System.Windows.Forms.Form
 
-    Private Sub TXT_EQ_TopTrap_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles bfv.Validating
+    Private Sub TXT_EQ_TopTrap_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TopTrapTextBox.Validating
         Dim minValue As Double = NumericConstants.GetDouble(8)
         Dim maxValue As Double = NumericConstants.GetDouble(88)
         Try

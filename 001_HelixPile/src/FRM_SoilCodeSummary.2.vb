@@ -3,7 +3,7 @@ Partial Public Class FRM_SoilCodeSummary
 
    'Required by the Windows Form Designer
 
-   Private Sub BTN_Apply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mt.Click
+   Private Sub BTN_Apply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton.Click
       Try
          Dim selectedRows() As Integer
          Dim rowIndex As Integer

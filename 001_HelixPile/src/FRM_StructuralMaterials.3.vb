@@ -256,13 +256,13 @@ Partial Public Class FRM_StructuralMaterials
         Catch ex As Exception
         End Try
     End Sub
-    Private Sub BTNOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvq.Click
+    Private Sub BTNOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OkButton.Click
         'Call the Result
 
         GetVals = NumericConstants.GetInt(0) <> 0
         Hide()
     End Sub
-    Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvp.Click
+    Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CancelButton.Click
         Hide()
     End Sub
 

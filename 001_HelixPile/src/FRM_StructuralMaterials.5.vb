@@ -1,7 +1,7 @@
 Partial Public Class FRM_StructuralMaterials
     Inherits System.Windows.Forms.Form
 
-    Private Sub BTN_AddSteel_Click(sender As Object, e As EventArgs) Handles AddSteelButton.Click
+    Private Sub BTN_AddSteel_Click(sender As Object, e As EventArgs) Handles AddButton.Click
 
         Dim ll As Integer
 
@@ -268,7 +268,7 @@ Partial Public Class FRM_StructuralMaterials
         SecondaryList.Items(ll) = newName
     End Sub
 
-    Private Sub TXT_W_Name_Validated(sender As Object, e As EventArgs) Handles WoodNameTextBox.Validated
+    Private Sub TXT_W_Name_Validated(sender As Object, e As EventArgs) Handles TimberNameBox.Validated
         ValidationErrors.SetError(sender, "")
 
         Dim newName As String = sender.Text
@@ -319,7 +319,7 @@ Partial Public Class FRM_StructuralMaterials
         _steelMaterials(ll).UnitWeight = sender.Text
     End Sub
 
-    Private Sub TXT_gconc_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SteelUnitWeightTextBox.Validating, ConcreteTextBox.Validating, WoodUnitWeightTextBox.Validating
+    Private Sub TXT_gconc_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SteelUnitWeightTextBox.Validating, ConcreteTextBox.Validating, TimberGBox.Validating
         Try
             ValidatePositiveNumber(sender)
 
@@ -329,14 +329,14 @@ Partial Public Class FRM_StructuralMaterials
             ValidationErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_gWood_Validated(sender As Object, e As EventArgs) Handles WoodUnitWeightTextBox.Validated
+    Private Sub TXT_gWood_Validated(sender As Object, e As EventArgs) Handles TimberGBox.Validated
         ValidationErrors.SetError(sender, "")
         Dim j As String = sender.Text
         Dim ll As Integer = OtherList.SelectedIndex
         _otherMaterials(ll).UnitWeight = sender.Text
     End Sub
 
-    Private Sub TXT_Ewood_Validated(sender As Object, e As EventArgs) Handles WoodModulusTextBox.Validated
+    Private Sub TXT_Ewood_Validated(sender As Object, e As EventArgs) Handles EwoodTextBox.Validated
         ValidationErrors.SetError(sender, "")
         Dim j As String = sender.Text
         Dim ll As Integer = OtherList.SelectedIndex
@@ -350,7 +350,7 @@ Partial Public Class FRM_StructuralMaterials
         _steelMaterials(ll).ElasticModulus = sender.Text
     End Sub
 
-    Private Sub TXT_ESTeel_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SteelModulusTextBox.Validating, EsteelTextBox.Validating, WoodModulusTextBox.Validating
+    Private Sub TXT_ESTeel_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SteelModulusTextBox.Validating, EsteelTextBox.Validating, EwoodTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception

@@ -213,7 +213,7 @@ Partial Public Class FRM_StructuralMaterials
         End Try
     End Sub
 
-    Private Sub BTN_Add_RebarSteel_Click(sender As Object, e As EventArgs) Handles AddRebarButton.Click
+    Private Sub BTN_Add_RebarSteel_Click(sender As Object, e As EventArgs) Handles AddRebarSteelButton.Click
         Dim Name As String, ID As Integer, IP As Integer
         Dim NewMaterial As MaterialRoutines.Material
         Dim IFound As Boolean

@@ -101,7 +101,7 @@ Partial Public Class FRM_Tiebacks
         End Try
     End Sub
 
-    Private Sub TXT_Afree_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles lee.Validated
+    Private Sub TXT_Afree_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles AfreeTextBox.Validated
         ErrorDisplay.SetError(sender, "")
         Dim inputText As String = sender.Text
         Dim index As Integer = TiebackList.SelectedIndex
@@ -116,7 +116,7 @@ Partial Public Class FRM_Tiebacks
         End Try
     End Sub
 
-    Private Sub TXT_Afree_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles lee.Validating
+    Private Sub TXT_Afree_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles AfreeTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception
@@ -124,7 +124,7 @@ Partial Public Class FRM_Tiebacks
             ErrorDisplay.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_AllSTR_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles lfi.Validated
+    Private Sub TXT_AllSTR_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles AllStrTextBox.Validated
         ErrorDisplay.SetError(sender, "")
         Dim inputText As String = sender.Text
         Dim index As Integer = TiebackList.SelectedIndex
@@ -139,7 +139,7 @@ Partial Public Class FRM_Tiebacks
         End Try
     End Sub
 
-    Private Sub TXT_AllSTR_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles lfi.Validating
+    Private Sub TXT_AllSTR_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles AllStrTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
             Dim enteredValue As Double = CDbl(sender.Text)
@@ -172,7 +172,7 @@ Partial Public Class FRM_Tiebacks
         End Try
     End Sub
 
-    Private Sub TXT_Dfix_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles lds.Validated
+    Private Sub TXT_Dfix_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles DfixTextBox.Validated
         ErrorDisplay.SetError(sender, "")
         Dim inputText As String = sender.Text
         Dim index As Integer = TiebackList.SelectedIndex
@@ -189,7 +189,7 @@ Partial Public Class FRM_Tiebacks
         End Try
     End Sub
 
-    Private Sub TXT_Dfix_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles lds.Validating
+    Private Sub TXT_Dfix_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles DfixTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
 
@@ -199,7 +199,7 @@ Partial Public Class FRM_Tiebacks
         End Try
     End Sub
 
-    Private Sub TXT_Fc_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles lek.Validated
+    Private Sub TXT_Fc_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles FcTextBox.Validated
         ErrorDisplay.SetError(sender, "")
         Dim inputText As String = sender.Text
         Dim index As Integer = TiebackList.SelectedIndex
@@ -223,7 +223,7 @@ Partial Public Class FRM_Tiebacks
 
     End Sub
 
-    Private Sub TXT_Fc_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles lek.Validating
+    Private Sub TXT_Fc_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles FcTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception

@@ -54,13 +54,13 @@ Partial Public Class FRM_Tiebacks
         End Try
     End Sub
 
-    Private Sub TXT_RED_DL_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles RedDlTextBox.Validated
+    Private Sub TXT_RED_DL_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles RedDesignLoadBox.Validated
         Me.ErrorDisplay.SetError(sender, "")
         Dim strvarname As String = sender.Text
         'No component data here!
     End Sub
 
-    Private Sub TXT_RED_DL_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles RedDlTextBox.Validating
+    Private Sub TXT_RED_DL_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles RedDesignLoadBox.Validating
         Try
             ValidatePositiveNumber(sender)
             Dim NewRDL As Double = sender.Value

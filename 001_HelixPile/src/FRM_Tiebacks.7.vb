@@ -26,7 +26,7 @@ Partial Public Class FRM_Tiebacks
 
     End Sub
 
-    Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbs.Click
+    Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
         If AppState.IsCalculated Then
             Dim result As Integer
             If AppState.StageCount = 1 Then
@@ -52,7 +52,7 @@ Partial Public Class FRM_Tiebacks
 
     End Sub
 
-    Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbr.Click
+    Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
 
         GetValues = False
 
@@ -240,7 +240,7 @@ Partial Public Class FRM_Tiebacks
     End Sub
 
 
-    Private Sub BTNNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbn.Click
+    Private Sub BTNNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewButton.Click
         Try
             Dim i As Integer = _tiebacks.GetUpperBound(0)
             i += 1
@@ -375,7 +375,7 @@ Partial Public Class FRM_Tiebacks
 
     End Sub
 
-    Private Sub RBTN_Delete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbo.Click
+    Private Sub RBTN_Delete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteButton.Click
         Try
             Dim N As Integer = TiebackList.SelectedIndex
             Dim i As Integer

@@ -1,7 +1,7 @@
 Partial Public Class FRM_Tiebacks
     Inherits System.Windows.Forms.Form
 
-    Private Sub BTN_Import_Click(sender As Object, e As EventArgs) Handles BTN_Import.Click
+    Private Sub BTN_Import_Click(sender As Object, e As EventArgs) Handles ImportButton.Click
         Dim anchorDatabase As New FRM_AnchorDataBase
         If anchorDatabase.PassValues = True Then
             Dim message = StringResources.Decode("", 60048) & StringResources.Decode("", 61014)
@@ -37,7 +37,7 @@ Partial Public Class FRM_Tiebacks
         GeoGroup.Visible = AdvancedGeoToggle.Pressed
     End Sub
 
-    Private Sub RB_Type_Click(sender As Object, e As EventArgs) Handles RB_Type_0.Click, RB_Type_1.Click, RB_Type_2.Click
+    Private Sub RB_Type_Click(sender As Object, e As EventArgs) Handles TypeRadioOne.Click, TypeRadioTwo.Click, TypeRadioThree.Click
         Try
             Dim selected As Integer = TiebackList.SelectedIndex
             _tiebacks(selected).Type = CInt(CallByName(sender, StringResources.Decode("", 59514), CallType.Get))
@@ -47,7 +47,7 @@ Partial Public Class FRM_Tiebacks
         End Try
     End Sub
 
-    Private Sub RB_Type_0_CheckedChanged(sender As Object, e As EventArgs) Handles RB_Type_0.CheckedChanged, RB_Type_1.CheckedChanged, RB_Type_2.CheckedChanged
+    Private Sub RB_Type_0_CheckedChanged(sender As Object, e As EventArgs) Handles TypeRadioOne.CheckedChanged, TypeRadioTwo.CheckedChanged, TypeRadioThree.CheckedChanged
         Dim panelFourOn, panelThreeOn, panelOneOn As Boolean
         Select Case CallByName(sender, StringResources.Decode("", 59318), CallType.Get)
             Case NumericConstants.GetInt(1)

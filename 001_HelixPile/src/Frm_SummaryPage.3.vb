@@ -153,7 +153,7 @@ Partial Public Class FRM_SummaryPage
         End Try
     End Sub
 
-    Private Sub BTN_CopyTable_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BTN_CopyTable.Click
+    Private Sub BTN_CopyTable_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CopyTableButton.Click
         Try
             Dim IdxActivePage As Integer = Me.PagesTabs.SelectedIndex
             Dim ActiveTabName As String = Me.PagesTabs.SelectedTab.Text
@@ -287,7 +287,7 @@ Partial Public Class FRM_SummaryPage
         PassResultsToGridPlateResultsStage(Me.LowerGrid, ModelInfo.DesignSections(Me._designSectionIndex), 0, stageIndex)
     End Sub
 
-    Private Sub BTN_GenReports_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BTN_GenReports.Click
+    Private Sub BTN_GenReports_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ReportsButton.Click
         Dim Test As New FRM_Reports
         Try
             Test.ShowDialog()
@@ -376,7 +376,7 @@ Partial Public Class FRM_SummaryPage
 
     End Sub
 
-    Private Sub LinkLabel1_502_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1_502.LinkClicked
+    Private Sub LinkLabel1_502_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles HelpLink.LinkClicked
         Process.Start("https://www.youtube.com/watch?v=u5unx_GH5Gw&list=PLgBs9Q2pBwUfk9v3VstIdWU5O6HScLKk5&index=20")
     End Sub
 

@@ -310,7 +310,7 @@ Partial Public Class LayerData
 
     End Sub
 
-    Private Sub BTNdelBoring_Click(sender As Object, e As EventArgs) Handles removeLayerButton.Click
+    Private Sub BTNdelBoring_Click(sender As Object, e As EventArgs) Handles DeleteBoringButton.Click
         Dim fbe As Integer
         Dim Msg As String = My.Resources.RemoveBoringMessage
         Msg += My.Resources.WHint
@@ -338,7 +338,7 @@ Partial Public Class LayerData
         End Try
     End Sub
 
-    Private Sub EditSoilPropertiesToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles layerContextMenuItem.Click
+    Private Sub EditSoilPropertiesToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EditSoilPropertiesMenuItem.Click
         Try
             Dim ActiveBoring As Integer
             Dim ActiveLayer As Integer
@@ -368,7 +368,7 @@ Partial Public Class LayerData
         Next
     End Sub
 
-    Private Sub BTN_DeleteLayer_Click(sender As Object, e As EventArgs) Handles applyButton2.Click
+    Private Sub BTN_DeleteLayer_Click(sender As Object, e As EventArgs) Handles DeleteLayerButton.Click
         Dim LTDG As Integer
         Dim TotLayNum As Integer
         Dim LayerNum As Integer
@@ -441,7 +441,7 @@ Partial Public Class LayerData
             Next
         End If
     End Sub
-    Private Sub BTN_EditSPT_Click(sender As Object, e As EventArgs) Handles browseButton2.Click
+    Private Sub BTN_EditSPT_Click(sender As Object, e As EventArgs) Handles EditSptButton.Click
         Dim OldSelectedSPTIndex As Integer = SptCombo.SelectedIndex
         Dim SPTindex As Integer = -1
         Dim layerindex As Integer

@@ -3,7 +3,7 @@ Partial Public Class LayerData
 
 #Region "Other Form PROPERTIES"
 
-    Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles saveButton.Click
+    Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
         GetVals = True
         Me.Hide()
     End Sub
@@ -89,7 +89,7 @@ Partial Public Class LayerData
             ModelInfo.Project3D.ResetALLDesignSections()
         End If
     End Sub
-    Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles closeButton2.Click
+    Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
         Me.Hide()
     End Sub
     Private Sub UpdateMyUnits(ByVal Unit As ProjectInfoHelper.ProjectInfo2)

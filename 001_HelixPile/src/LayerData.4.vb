@@ -10,7 +10,7 @@ Partial Public Class LayerData
             Throw New Exception(My.Resources.Messages.MSG22)
         End If
     End Sub
-    Private Sub TXTelev_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTelev.Validated
+    Private Sub TXTelev_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles ElevationBox.Validated
         InputErrorProvider.SetError(sender, "")
         Dim h As Integer = _layerIndex + 1
         Dim HBORING As Integer = BoringListBox.SelectedIndex + 1
@@ -18,7 +18,7 @@ Partial Public Class LayerData
         _boringList(HBORING).Layers(h).EL = kq
         LayerGrid(_layerIndex, 0) = kq
     End Sub
-    Private Sub TXTelev_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTelev.Validating
+    Private Sub TXTelev_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ElevationBox.Validating
         Try
             Dim Xp As Double = MaxValueBox.Text
             ValidateNumber(sender)
@@ -34,14 +34,14 @@ Partial Public Class LayerData
             InputErrorProvider.SetError(sender, ex.Message())
         End Try
     End Sub
-    Private Sub TXTX_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTX.Validated
+    Private Sub TXTX_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles XCoordinateTextBox.Validated
         InputErrorProvider.SetError(sender, "")
         Dim h As Integer = _layerIndex + 1
         Dim HBORING As Integer = BoringListBox.SelectedIndex + 1
         Dim kq As String = sender.Text
         _boringList(HBORING).X = kq
     End Sub
-    Private Sub TXTX_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTX.Validating
+    Private Sub TXTX_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles XCoordinateTextBox.Validating
         Try
             ValidateNumber(sender)
             Dim elev As Double = sender.Text
@@ -50,14 +50,14 @@ Partial Public Class LayerData
             InputErrorProvider.SetError(sender, ex.Message())
         End Try
     End Sub
-    Private Sub TXTY_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTY.Validated
+    Private Sub TXTY_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles YCoordinateTextBox.Validated
         InputErrorProvider.SetError(sender, "")
         Dim h As Integer = _layerIndex + 1
         Dim HBORING As Integer = BoringListBox.SelectedIndex + 1
         Dim kq As String = sender.Text
         _boringList(HBORING).Y = kq
     End Sub
-    Private Sub TXTY_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTY.Validating
+    Private Sub TXTY_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles YCoordinateTextBox.Validating
         Try
             ValidateNumber(sender)
             Dim elev As Double = sender.Text
@@ -84,7 +84,7 @@ Partial Public Class LayerData
         End Try
     End Sub
 
-    Private Sub TXT_OCR_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_OCR.Validated
+    Private Sub TXT_OCR_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles OcrBox.Validated
         InputErrorProvider.SetError(sender, "")
         Dim h As Integer = _layerIndex + 1
         Dim HBORING As Integer = BoringListBox.SelectedIndex + 1
@@ -98,7 +98,7 @@ Partial Public Class LayerData
         KoTextBox.Text = _boringList(HBORING).Layers(h).Ko
         GetTemporaryBoring(HBORING)
     End Sub
-    Private Sub TXT_OCR_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_OCR.Validating
+    Private Sub TXT_OCR_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OcrBox.Validating
 
         Try
             Dim mymin As Double = 0.3
@@ -131,7 +131,7 @@ Partial Public Class LayerData
             InputErrorProvider.SetError(sender, ex.Message())
         End Try
     End Sub
-    Private Sub TXTName_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTName.Validated
+    Private Sub TXTName_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles BoringNameTextBox.Validated
         InputErrorProvider.SetError(sender, "")
         Dim h As Integer = _layerIndex + 1
         Dim HBORING As Integer = BoringListBox.SelectedIndex + 1
@@ -139,7 +139,7 @@ Partial Public Class LayerData
         _boringList(HBORING).Name = kq
         BoringListBox.Items(BoringListBox.SelectedIndex) = _boringList(HBORING).Name
     End Sub
-    Private Sub TXTName_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTName.Validating
+    Private Sub TXTName_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles BoringNameTextBox.Validating
         Try
             If sender.Text = "" Then sender.Text = My.Resources.Messages.MSG78
         Catch ex As Exception
@@ -246,7 +246,7 @@ Partial Public Class LayerData
             Return 0 ' trường hợp không tìm được
         End Try
     End Function
-    Private Sub BTNaddBoring_Click(sender As Object, e As EventArgs) Handles BTNaddBoring.Click
+    Private Sub BTNaddBoring_Click(sender As Object, e As EventArgs) Handles AddBoringButton.Click
         Try
             _boringList.Add(New BoringHelpers.Boring(False, False)) ' add boring object
             _boringCount = _boringList.Count - 1       ' set boring index = last one
@@ -267,7 +267,7 @@ Partial Public Class LayerData
             MsgBox(ex.ToString)
         End Try
     End Sub
-    Private Sub BTN_CloneBoring_click(sender As Object, e As EventArgs) Handles BTNcloneBoring.Click
+    Private Sub BTN_CloneBoring_click(sender As Object, e As EventArgs) Handles CloneButton.Click
 
         Dim myindex As Integer = BoringListBox.SelectedIndex + 1
         _boringCount += 1

@@ -3,14 +3,14 @@ Partial Public Class FRM_StructuralMaterials
 
 #Region "Conc"
     'B. Conc
-    Private Sub TXT_Euser_Validated(sender As Object, e As EventArgs) Handles wRc_ELa.Validated
+    Private Sub TXT_Euser_Validated(sender As Object, e As EventArgs) Handles UserTextBox.Validated
         Me.ValidationErrors.SetError(sender, "")
         Dim c As String = sender.Text
         Dim indsD As Integer
         indsD = Me.SecondaryList.SelectedIndex
         _secondaryMaterials(indsD).ElasticModulus = sender.Text
     End Sub
-    Private Sub TXT_Euser_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles wRc_ELa.Validating
+    Private Sub TXT_Euser_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles UserTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception
@@ -18,7 +18,7 @@ Partial Public Class FRM_StructuralMaterials
             Me.ValidationErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_Fc_Validated(sender As Object, e As EventArgs) Handles wSc_FC.Validated
+    Private Sub TXT_Fc_Validated(sender As Object, e As EventArgs) Handles ConcreteStrengthTextBox.Validated
         Me.ValidationErrors.SetError(sender, "")
         Dim c As String = sender.Text
         Dim indsD As Integer
@@ -45,7 +45,7 @@ Partial Public Class FRM_StructuralMaterials
 
 
     End Sub
-    Private Sub TXT_Fc_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles wSc_FC.Validating
+    Private Sub TXT_Fc_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles ConcreteStrengthTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception
@@ -53,7 +53,7 @@ Partial Public Class FRM_StructuralMaterials
             Me.ValidationErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_FyRebar_Validated(sender As Object, e As EventArgs) Handles wRs_FY.Validated
+    Private Sub TXT_FyRebar_Validated(sender As Object, e As EventArgs) Handles RebarFyTextBox.Validated
         Me.ValidationErrors.SetError(sender, "")
         Dim c As String = sender.Text
         Dim indsD As Integer
@@ -61,7 +61,7 @@ Partial Public Class FRM_StructuralMaterials
         _rebarMaterials(indsD).BaseStrength = sender.Text
         _rebarMaterials(indsD).Stresses(0) = sender.Text
     End Sub
-    Private Sub TXT_FyRebar_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles wRs_FY.Validating
+    Private Sub TXT_FyRebar_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles RebarFyTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception
@@ -110,7 +110,7 @@ Partial Public Class FRM_StructuralMaterials
             Me.ValidationErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_FySteel_Validated(sender As Object, e As EventArgs) Handles wSs_FY.Validated
+    Private Sub TXT_FySteel_Validated(sender As Object, e As EventArgs) Handles FtValueBox.Validated
         Me.ValidationErrors.SetError(sender, "")
         Dim c As String = sender.Text
         Try
@@ -120,7 +120,7 @@ Partial Public Class FRM_StructuralMaterials
         Catch ex As Exception
         End Try
     End Sub
-    Private Sub TXT_FySteel_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles wSs_FY.Validating
+    Private Sub TXT_FySteel_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles FtValueBox.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception
@@ -128,7 +128,7 @@ Partial Public Class FRM_StructuralMaterials
             Me.ValidationErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_FuSteel_Validated(sender As Object, e As EventArgs) Handles wSs_FU.Validated
+    Private Sub TXT_FuSteel_Validated(sender As Object, e As EventArgs) Handles FutValueBox.Validated
         Me.ValidationErrors.SetError(sender, "")
         Dim c As String = sender.Text
         Try
@@ -138,7 +138,7 @@ Partial Public Class FRM_StructuralMaterials
         Catch ex As Exception
         End Try
     End Sub
-    Private Sub TXT_FuSteel_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles wSs_FU.Validating
+    Private Sub TXT_FuSteel_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles FutValueBox.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception
@@ -148,14 +148,14 @@ Partial Public Class FRM_StructuralMaterials
     End Sub
     '09. Wood
 
-    Private Sub TXT_FbuWood_Validated(sender As Object, e As EventArgs) Handles wWood_Fb.Validated
+    Private Sub TXT_FbuWood_Validated(sender As Object, e As EventArgs) Handles FbuWoodTextBox.Validated
         Me.ValidationErrors.SetError(sender, "")
         Dim c As String = sender.Text
         Dim indsD As Integer
         indsD = Me.OtherList.SelectedIndex
         _otherMaterials(indsD).BaseStrength = sender.Text
     End Sub
-    Private Sub TXT_FbuWood_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles wWood_Fb.Validating, wWood_Fc.Validating
+    Private Sub TXT_FbuWood_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles FbuWoodTextBox.Validating, FbuWoodInput.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception
@@ -163,21 +163,21 @@ Partial Public Class FRM_StructuralMaterials
             Me.ValidationErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_FcuWood_Validated(sender As Object, e As EventArgs) Handles wWood_Fc.Validated
+    Private Sub TXT_FcuWood_Validated(sender As Object, e As EventArgs) Handles FbuWoodInput.Validated
         Me.ValidationErrors.SetError(sender, "")
         Dim c As String = sender.Text
         Dim indsD As Integer
         indsD = Me.OtherList.SelectedIndex
         _otherMaterials(indsD).CompressiveStrength = sender.Text
     End Sub
-    Private Sub TXT_FtuWood_Validated(sender As Object, e As EventArgs) Handles wWood_Ft.Validated
+    Private Sub TXT_FtuWood_Validated(sender As Object, e As EventArgs) Handles FtuWoodTextBox.Validated
         Me.ValidationErrors.SetError(sender, "")
         Dim c As String = sender.Text
         Dim indsD As Integer
         indsD = Me.OtherList.SelectedIndex
         _otherMaterials(indsD).Stresses(0) = sender.Text
     End Sub
-    Private Sub TXT_FtuWood_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles wWood_Ft.Validating
+    Private Sub TXT_FtuWood_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles FtuWoodTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception
@@ -185,14 +185,14 @@ Partial Public Class FRM_StructuralMaterials
             Me.ValidationErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_FvuWood_Validated(sender As Object, e As EventArgs) Handles wWood_Fv.Validated
+    Private Sub TXT_FvuWood_Validated(sender As Object, e As EventArgs) Handles FvuWoodTextBox.Validated
         Me.ValidationErrors.SetError(sender, "")
         Dim c As String = sender.Text
         Dim indsD As Integer
         indsD = Me.OtherList.SelectedIndex
         _otherMaterials(indsD).ShearStrength = sender.Text
     End Sub
-    Private Sub TXT_FvuWood_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles wWood_Fv.Validating
+    Private Sub TXT_FvuWood_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles FvuWoodTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception
@@ -200,7 +200,7 @@ Partial Public Class FRM_StructuralMaterials
             Me.ValidationErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub BTN_Import_RebarSteel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles wRs_BtnimportFromCBFEMdbase.Click
+    Private Sub BTN_Import_RebarSteel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImportRebarSteelButton.Click
         Dim tmpM As String
         Dim ind As Integer
         Dim Fc_OBJ As Integer
@@ -223,7 +223,7 @@ Partial Public Class FRM_StructuralMaterials
 
         End Try
     End Sub
-    Private Sub BTN_Import_Conc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles wSc_Btn_Import_from_DataBase.Click
+    Private Sub BTN_Import_Conc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImportConcreteButton.Click
         Dim tmpM As String
         Dim ind As Integer
         Dim Fc_OBJ As Integer
@@ -248,7 +248,7 @@ Partial Public Class FRM_StructuralMaterials
 
 
     End Sub
-    Private Sub BTN_Add_Conc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles wSc_Btn_AddConcreteMaterial.Click
+    Private Sub BTN_Add_Conc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddConcreteButton.Click
         Dim tmpM As String
         Dim ind As Integer
         Dim Fc_OBJ As Integer
