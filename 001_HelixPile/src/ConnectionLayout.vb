@@ -34,11 +34,11 @@ Partial Module ConnectionLayout
         Public Label As String = ""
 
         Public BasePlateWeld As Double = BinaryResources.GetDouble(491)
-        Public BasePlateWelds As New List(Of Global.SteelConnection.Weld)
+        Public BasePlateWelds As New List(Of Global.HelixPile.SteelConnection.Weld)
 
         Public StrutWeld As Double
-        Public StrutWelds As New List(Of Global.SteelConnection.Weld)
-        Public Stiffeners As New List(Of Global.SteelConnection.StiffenerPlate)
+        Public StrutWelds As New List(Of Global.HelixPile.SteelConnection.Weld)
+        Public Stiffeners As New List(Of Global.HelixPile.SteelConnection.StiffenerPlate)
 
         Public Catalog As New PathDetection.PathShape
 
@@ -53,7 +53,7 @@ Partial Module ConnectionLayout
         Public Stub_L As Double
         Public Stub_C As Double
         Public ConnectorWeld As Double = BinaryResources.GetDouble(491)
-        Public ConnectorWelds As New List(Of Global.SteelConnection.Weld)
+        Public ConnectorWelds As New List(Of Global.HelixPile.SteelConnection.Weld)
 
         'the results for each side of the section
         Public RES As New List(Of SteelConnectionModule.SteelConnectionDeepResults)
@@ -105,10 +105,10 @@ Partial Module ConnectionLayout
             C.AngHOR = Me.AngHOR
             C.AngVER = Me.AngVER
             C.BasePlateWeld = Me.BasePlateWeld
-            C.BasePlateWelds.AddRange(Global.SteelConnection.Weld.CloneList(Me.BasePlateWelds))
-            C.StrutWelds.AddRange(Global.SteelConnection.Weld.CloneList(Me.StrutWelds))
-            C.ConnectorWelds.AddRange(Global.SteelConnection.Weld.CloneList(Me.ConnectorWelds))
-            C.Stiffeners.AddRange(Global.SteelConnection.StiffenerPlate.CloneList(Me.Stiffeners))
+            C.BasePlateWelds.AddRange(Global.HelixPile.SteelConnection.Weld.CloneList(Me.BasePlateWelds))
+            C.StrutWelds.AddRange(Global.HelixPile.SteelConnection.Weld.CloneList(Me.StrutWelds))
+            C.ConnectorWelds.AddRange(Global.HelixPile.SteelConnection.Weld.CloneList(Me.ConnectorWelds))
+            C.Stiffeners.AddRange(Global.HelixPile.SteelConnection.StiffenerPlate.CloneList(Me.Stiffeners))
             C.ConnectionBeamType = Me.ConnectionBeamType
             C.Beam = Me.Beam
             C.Stub_C = Me.Stub_C
@@ -143,11 +143,11 @@ Partial Module ConnectionLayout
             destConnection.CoverPlateTag = Me.CoverPlateTag
             destConnection.BasePlateWeld = Me.BasePlateWeld
             destConnection.BasePlateWelds.Clear()
-            destConnection.BasePlateWelds.AddRange(Global.SteelConnection.Weld.CloneList(Me.BasePlateWelds))
+            destConnection.BasePlateWelds.AddRange(Global.HelixPile.SteelConnection.Weld.CloneList(Me.BasePlateWelds))
             destConnection.StrutWelds.Clear()
-            destConnection.StrutWelds.AddRange(Global.SteelConnection.Weld.CloneList(Me.StrutWelds))
+            destConnection.StrutWelds.AddRange(Global.HelixPile.SteelConnection.Weld.CloneList(Me.StrutWelds))
             destConnection.ConnectorWelds.Clear()
-            destConnection.ConnectorWelds.AddRange(Global.SteelConnection.Weld.CloneList(Me.ConnectorWelds))
+            destConnection.ConnectorWelds.AddRange(Global.HelixPile.SteelConnection.Weld.CloneList(Me.ConnectorWelds))
             destConnection.ConnectorWeld = Me.ConnectorWeld
             If Me.Stiffeners.Count > 0 Then
                 For Each St In destConnection.Stiffeners
@@ -191,7 +191,7 @@ Partial Module ConnectionLayout
 
         End Sub
 
-        Public Function ReturnMatchingWeld(ByRef Side As Integer) As Global.SteelConnection.Weld
+        Public Function ReturnMatchingWeld(ByRef Side As Integer) As Global.HelixPile.SteelConnection.Weld
             'Returns the strut weld on the given side, if the connection includes one
             For Each w In StrutWelds
                 If w.SideIndex = Side Then
@@ -210,7 +210,7 @@ Partial Module ConnectionLayout
             If ReturnMatchingBasePlateWeld(Side) IsNot Nothing Then Return True Else Return False
         End Function
 
-        Public Function ReturnMatchingBasePlateWeld(ByRef Side As Integer) As Global.SteelConnection.Weld
+        Public Function ReturnMatchingBasePlateWeld(ByRef Side As Integer) As Global.HelixPile.SteelConnection.Weld
             'Returns the base plate weld on the given side, if the connection includes one
             For Each w In BasePlateWelds
                 If w.SideIndex = Side Then
@@ -223,14 +223,14 @@ Partial Module ConnectionLayout
         Public Sub AddOrAdjustMatchingWeld(ByRef Length As Double, ByRef Side As Integer, ByVal DeleteExisting As Boolean)
             If IncludesWeldOnSide(Side) = False Then
                 If DeleteExisting Then StrutWelds.Clear()
-                Dim N As New Global.SteelConnection.Weld
+                Dim N As New Global.HelixPile.SteelConnection.Weld
                 N.Use = True
                 N.Throat = Me.BaseWeld
                 N.L = Length
                 N.SideIndex = Side
                 StrutWelds.Add(N)
             Else
-                Dim W As Global.SteelConnection.Weld = ReturnMatchingWeld(Side)
+                Dim W As Global.HelixPile.SteelConnection.Weld = ReturnMatchingWeld(Side)
                 W.Use = True
                 W.L = Length
                 W.SideIndex = Side

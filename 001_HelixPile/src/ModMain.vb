@@ -134,7 +134,7 @@ Partial Module ModMain
     Public RebarSteel() As StructuralMaterial
     Public Timber() As StructuralMaterial
     Public UserMat() As StructuralMaterial
-    Public CurrentLanguage As Lang.Language
+    Public CurrentLanguage As FormLocalizer.LanguageRegistry.LanguageInfo
     Public nDesignSection As Integer
     Public OptionSetActualScale As Boolean
     Public OptionSetCustomResultScale As Boolean

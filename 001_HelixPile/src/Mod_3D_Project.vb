@@ -115,26 +115,26 @@ Module MOD_3D_Project
         Public DCP_Records As New List(Of MOD_DCP.DCP_Record)
 
         Public Footings As New List(Of MOD_Footings.Footing)
-        Public Buildings As New List(Of MOD_Buildings.Building)
+        Public Buildings As New List(Of BuildingModel.Building)
 
-        Public UniformAreaSurcharges As New List(Of MOD_UniformAreaSurcharge.UniformAreaSurcharge)
+        Public UniformAreaSurcharges As New List(Of UniformSurchargeTools.UniformSurcharge)
         ''' <summary>
         ''' Arrays, unlike the lists around them, start as Nothing.
         ''' </summary>
-        Public PointLoads As MOD_PointLoads.PointLoad()
-        Public Vehicles As MOD_PointLoads.Vehicle()
+        Public PointLoads As LoadCalculator.PointLoad()
+        Public Vehicles As LoadCalculator.Vehicle()
 
         Public StoneColumnSections As New List(Of MOD_StoneColumn.StoneColumn)
 
 
-        Public GeoTextiles As New List(Of MOD_Geogrids.Geotextile)
+        Public GeoTextiles As New List(Of ReinforcementLists.GeoTextile)
 
         Public LoadImports As New List(Of MOD_ExternalLoadImporter.ExternalLoadImporter)
 
 
         Public PileFinConfigs As New List(Of MOD_PileFins.PileFinConfiguration)
 
-        Public MapRef As New MOD_MapReferences.MapReference
+        Public MapRef As New MapDataHelpers.MapData
 
 
         Public Sub ResetAllDesignSections()
