@@ -14,7 +14,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim nmax As Integer = RES.IsActive.GetUpperBound(0)
             ' This is a snapshot of the untrimmed sections. Every trim starts from this list
             ' rather than from SP.Li, which each trim clears and rebuilds.
-            Dim Litemp As New List(Of MOD_SettlementAnalysis.Lsection) 'save Li reference 'this allows us to recreate the pile configutarion at different depths
+            Dim Litemp As New List(Of Lsection) 'save Li reference 'this allows us to recreate the pile configutarion at different depths
             For i = 1 To SP.Li.Count
                 Litemp.Add(SP.Li(i - 1).clone)
             Next
@@ -286,7 +286,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' 2-4, 4-5; with L1+L2 = 12 the last becomes 4-12. L1 and L2 arrive as Single, so the new
         ''' ends carry single precision.
         ''' </summary>
-        Public Sub TrimPileToL2(ByRef originalLi As List(Of MOD_SettlementAnalysis.Lsection), ByRef pile As MOD_Helical.Helical_Pile, ByVal L1 As Single, ByVal L2 As Single)
+        Public Sub TrimPileToL2(ByRef originalLi As List(Of Lsection), ByRef pile As MOD_Helical.Helical_Pile, ByVal L1 As Single, ByVal L2 As Single)
 
             'pile is the pile which we are trimming.
 
@@ -345,7 +345,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' toe upward and the toe is moved to L1+L2. This routine also sets pile.Lfix to the final
         ''' toe depth minus L1.
         ''' </summary>
-        Public Sub TrimPileTolInverse(ByRef originalLi As List(Of MOD_SettlementAnalysis.Lsection), ByRef pile As MOD_Helical.Helical_Pile, ByVal L1 As Single, ByVal L2 As Single)
+        Public Sub TrimPileTolInverse(ByRef originalLi As List(Of Lsection), ByRef pile As MOD_Helical.Helical_Pile, ByVal L1 As Single, ByVal L2 As Single)
 
             'pile is the pile which we are trimming.
 
@@ -359,9 +359,9 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The routine works on clones, so the shifts never alter originalLi, which the caller
             ' reuses for every depth.
-            Dim LiTEST As New List(Of MOD_SettlementAnalysis.Lsection)
+            Dim LiTEST As New List(Of Lsection)
             Dim LICurr As Double = 0.0
-            For Each l As MOD_SettlementAnalysis.Lsection In originalLi
+            For Each l As Lsection In originalLi
                 LiTEST.Add(l.clone)
                 LICurr += l.dL
             Next
@@ -373,7 +373,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' get an offset of -2 and become -2..2 and 2..8.
             Dim DLimadjust As Double = LTotal - LICurr 'ending point of pile - current bottom of pile
 
-            For Each l As MOD_SettlementAnalysis.Lsection In LiTEST
+            For Each l As Lsection In LiTEST
                 'adjust Li and Lf for DLimadjust
                 l.Lf += DLimadjust
                 l.Li += DLimadjust

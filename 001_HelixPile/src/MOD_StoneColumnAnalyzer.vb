@@ -511,7 +511,7 @@ Module MOD_StoneColumnAnalyzer
                 Case 0
                     ReturnStoneColumnJ = c.J
                 Case 1
-                    Dim _idx As Integer = MOD_Geogrids.Geotextile.ReturnIndexFromTag(c.GeosyntheticTag, P3.GeoTextiles)
+                    Dim _idx As Integer = ReinforcementLists.GeoTextile.ReturnIndexFromTag(c.GeosyntheticTag, P3.GeoTextiles)
                     If _idx < 0 Then
                         If c.J = 0 Then
                             ReturnStoneColumnJ = 1

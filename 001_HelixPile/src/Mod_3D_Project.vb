@@ -235,7 +235,7 @@ Module MOD_3D_Project
             ' The last argument is the element name that ReadToXML matches on; the argument before
             ' it names each item.
             MOD_StoneColumn.StoneColumn.WriteXMLlist(w, StoneColumnSections, "List", "StoneColumnSections")
-            MOD_Geogrids.Geotextile.WriteXMLlist(w, GeoTextiles, "List", "GeoTextiles")
+            ReinforcementLists.GeoTextile.WriteXMLlist(w, GeoTextiles, "List", "GeoTextiles")
             ' The argument order differs from the two calls above: here the item tag comes before
             ' the list.
             MOD_ExternalLoadImporter.ExternalLoadImporter.WriteXMLlist(w, "List", LoadImports, "LoadImports")
@@ -274,14 +274,14 @@ Module MOD_3D_Project
             ' empty list rather than keeping the previous project's data. Soils, Borings, CPTlogs
             ' and the other lists are not touched by this method.
             StoneColumnSections = New List(Of MOD_StoneColumn.StoneColumn)
-            GeoTextiles = New List(Of MOD_Geogrids.Geotextile)
+            GeoTextiles = New List(Of ReinforcementLists.GeoTextile)
             LoadImports = New List(Of MOD_ExternalLoadImporter.ExternalLoadImporter)
             PileFinConfigs = New List(Of MOD_PileFins.PileFinConfiguration)
 
             SuProfiles = New List(Of MOD_SuProfile.SuProfile)
             ' Starts from a new MapReference, so a file without a MapRef element still leaves
             ' MapRef non-Nothing.
-            MapRef = New MOD_MapReferences.MapReference
+            MapRef = New MapDataHelpers.MapData
 
 
             For Each dmjs As Xml.XmlNode In wn
@@ -295,7 +295,7 @@ Module MOD_3D_Project
                         MOD_StoneColumn.StoneColumn.ReadXMLlist(dmjs.ChildNodes, StoneColumnSections)
 
                     Case "GeoTextiles"
-                        MOD_Geogrids.Geotextile.ReadXMLlist(dmjs.ChildNodes, GeoTextiles)
+                        ReinforcementLists.GeoTextile.ReadXMLlist(dmjs.ChildNodes, GeoTextiles)
 
                     Case "LoadImports"
                         MOD_ExternalLoadImporter.ExternalLoadImporter.ReadXMLlist(dmjs.ChildNodes, LoadImports)
