@@ -30,7 +30,7 @@ Partial Module MOD_DeepCalculator
                                     ByRef DS As MOD_DesignSection.DesignSection,
                                     ByRef qPermCalculated As Double,
                                     ByRef IncludeFieldSurchargesB As Boolean,
-                                    ByRef sc As MOD_SoilCodes.SoilCodeCase,
+                                    ByRef sc As SoilCodeDefaults.SoilCodeCase,
                                     ByRef P3 As Project3D_Deep) As Double
             Calculate_SZ_StripLoads_AtPoint = 0
             Dim SumS, s_z As Double

@@ -218,7 +218,7 @@ Module MOD_AreaLoad
         '*     This function returns the pressure load, q, acting on the selected slab surface
         '*     for a Stage MyStage according to the code user selects and the load group.
         '*******************************************************************************
-        Public Function CalculateStageLoad(ByRef MyF As Double, ByRef S As MOD_SoilCodes.SoilCodeCase, ByRef POS_DIR As Integer) As Double
+        Public Function CalculateStageLoad(ByRef MyF As Double, ByRef S As SoilCodeDefaults.SoilCodeCase, ByRef POS_DIR As Integer) As Double
 
             ' Both factors start at 1, so a Type that no branch below matches is returned
             ' unfactored.
