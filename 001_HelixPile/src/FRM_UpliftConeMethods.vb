@@ -34,12 +34,12 @@ Public Class FRM_UpliftConeMethods
         ResetCalculatedDesignSection(DS, False)
 
     End Sub
-    Private Sub UpdateFRM(ByRef LIC As PileAnalysisModule3.PileAnalysisSettings)
+    Private Sub UpdateFRM(ByRef LIC As ExposureClassHelper)
         MethodComboBox.SelectedIndex = LIC.UpliftConeMethod + 1
         DiameterMethodComboBox.SelectedIndex = LIC.UpliftDiameterMethod
         DiameterLimitTextBox.Text = LIC.UpliftDiameterLimit
     End Sub
-    Private Sub GetFRM(ByRef LIC As PileAnalysisModule3.PileAnalysisSettings)
+    Private Sub GetFRM(ByRef LIC As ExposureClassHelper)
         LIC.UpliftConeMethod = MethodComboBox.SelectedIndex - 1
         LIC.UpliftDiameterMethod = DiameterMethodComboBox.SelectedIndex
         LIC.UpliftDiameterLimit = CDbl(DiameterLimitTextBox.Text)

@@ -507,7 +507,7 @@ Partial Module MOD_ImportDingo
         ''' longitude. Address, city and country are copied from MyI, so project info should be
         ''' filled first.
         ''' </summary>
-        Public Sub ImportLocationSiteToMapRef(ByRef d As DingoFile, ByRef m As MapDataHelpers.MapData, ByRef MyI As ProjectInformation)
+        Public Sub ImportLocationSiteToMapRef(ByRef d As DingoFile, ByRef m As MapReference, ByRef MyI As ProjectInformation)
             For Each loc In d.Locations
                 Dim easting As Double
                 Dim northing As Double

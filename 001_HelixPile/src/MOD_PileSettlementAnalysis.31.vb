@@ -514,7 +514,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Function AxialCapacityUltStructuralCodes(ByRef SP As MOD_Helical.Helical_Pile, ByRef NH As Object, ByRef LoadType As Integer, ByRef C As ConcreteCodeDefaults.ConcreteCode, ByRef S As MOD_SteelCodes.Steel_Code, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef TD As MOD_TimberDesign.TimberDesignCode, ByRef OptUseFS As Boolean, ByRef FS As Double, Optional isnonprismatic As Boolean = False, Optional previoussectionid As Integer = 0, Optional percentage As Single = 0) As Double
+        Public Function AxialCapacityUltStructuralCodes(ByRef SP As MOD_Helical.Helical_Pile, ByRef NH As Object, ByRef LoadType As Integer, ByRef C As MOD_ConcreteCode.ConcreteCode, ByRef S As MOD_SteelCodes.Steel_Code, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef TD As MOD_TimberDesign.TimberDesignCode, ByRef OptUseFS As Boolean, ByRef FS As Double, Optional isnonprismatic As Boolean = False, Optional previoussectionid As Integer = 0, Optional percentage As Single = 0) As Double
 
             Dim Pst As Double
             Dim ST As MOD_SteelBeams.SteelBeam

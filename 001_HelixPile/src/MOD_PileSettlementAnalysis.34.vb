@@ -91,7 +91,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Function AxialCapacityWithPileSTRcode_NH_ULT(ByRef SP As MOD_Helical.Helical_Pile,
                                               ByRef LoadType As Integer,
-                                              ByRef C As ConcreteCodeDefaults.ConcreteCode,
+                                              ByRef C As MOD_ConcreteCode.ConcreteCode,
                                               ByRef S As MOD_SteelCodes.Steel_Code,
                                               ByRef MyI As MODprojectInfo.ProjectInformation,
                                               ByRef TD As MOD_TimberDesign.TimberDesignCode) As Double
@@ -115,7 +115,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Function AxialCapacityWithPileSTRcode_NH_DES(ByRef SP As MOD_Helical.Helical_Pile,
                                               ByRef LoadType As Integer,
-                                              ByRef C As ConcreteCodeDefaults.ConcreteCode,
+                                              ByRef C As MOD_ConcreteCode.ConcreteCode,
                                               ByRef S As MOD_SteelCodes.Steel_Code,
                                               ByRef MyI As MODprojectInfo.ProjectInformation,
                                               ByRef TD As MOD_TimberDesign.TimberDesignCode,
