@@ -191,9 +191,9 @@ Partial Module MOD_Footings
             ' Stages past the last entry of P reuse the last load.
             Dim MyN As Integer = Math.Min(MyN1, P.GetUpperBound(0))
             Dim x6 As Integer = -1
-            Dim CloserL As New sNode
-            Dim CloserR As New sNode
-            Dim BP1 As New sNode '  X, y 
+            Dim CloserL As New sNodeCl
+            Dim CloserR As New sNodeCl
+            Dim BP1 As New sNodeCl '  X, y 
             BP1.x = MyW.x
             BP1.y = MyW.RES.y
             Dim Beffect As Double
@@ -209,7 +209,7 @@ Partial Module MOD_Footings
             ' Distance from the near side's midpoint to either end of the spread length. With T1 =
             ' 2 and T2 = 4 it is sqrt(4 + 16) = 4.47, and stations beyond it are skipped.
             LrT = Math.Sqrt(T1 ^ 2 + (T2 * 0.5 + T1) ^ 2)
-            Dim TNode As New sNode
+            Dim TNode As New sNodeCl
             TNode.x = 0.5 * (CloserL.x + CloserR.x)
             TNode.y = 0.5 * (CloserL.y + CloserR.y)
             If (Math.Sqrt((BP1.x - TNode.x) ^ 2 + (BP1.y - TNode.y) ^ 2)) > LrT Then Return
@@ -282,7 +282,7 @@ Partial Module MOD_Footings
         ''' is the spread of the four midpoint distances, i.e. the footing extent measured away from
         ''' the wall.
         ''' </summary>
-        Private Sub SetCloserSideToWallLine(ByRef xp As Double, ByRef yp As Double, ByRef THETAwallRAD As Double, ByRef P1 As sNode, ByRef P2 As sNode, ByRef Beffect As Double)
+        Private Sub SetCloserSideToWallLine(ByRef xp As Double, ByRef yp As Double, ByRef THETAwallRAD As Double, ByRef P1 As sNodeCl, ByRef P2 As sNodeCl, ByRef Beffect As Double)
             Dim FX_I(3) As Integer
             Dim FY_I(3) As Integer
             Dim FX() As Double
@@ -349,15 +349,15 @@ Partial Module MOD_Footings
             End Select
 
         End Sub
-        Public Function FindProjectionPointOnWallLine(ByRef xp As Double, ByRef yp As Double, ByRef THETAwallRAD As Double, ByRef P1 As sNode, ByRef P2 As sNode) As sNode
-            Dim Pi As New sNode '  Pi
-            Dim PiT As New sNode '  Pi
+        Public Function FindProjectionPointOnWallLine(ByRef xp As Double, ByRef yp As Double, ByRef THETAwallRAD As Double, ByRef P1 As sNodeCl, ByRef P2 As sNodeCl) As sNodeCl
+            Dim Pi As New sNodeCl '  Pi
+            Dim PiT As New sNodeCl '  Pi
             Pi.x = 0.5 * (P1.x + P2.x)
             Pi.y = 0.5 * (P1.y + P2.y)
             Call Mod_Math.FindProjectionPointToLine(xp, yp, THETAwallRAD, Pi.x, Pi.y, PiT.x, PiT.y)
             Return PiT
         End Function
-        Public Function FindDiststanceToWallLine(ByRef xp As Double, ByRef yp As Double, ByRef THETAwallRAD As Double, ByRef P1 As sNode, ByRef P2 As sNode) As Double
+        Public Function FindDiststanceToWallLine(ByRef xp As Double, ByRef yp As Double, ByRef THETAwallRAD As Double, ByRef P1 As sNodeCl, ByRef P2 As sNodeCl) As Double
             Dim Pi As New sNodeCl '  Pi
             Dim Pc As New sNodeCl
             Pc.x = xp
