@@ -22,24 +22,24 @@ Partial Public Class FRM_LoadGroup
 
         If GetVals = True Then
             GetBasicFRM(MainLoadGroup, PID)
-            For i = 0 To DesignSections(MyGeneralFemModel).Stages.Count - 1
-                DesignSections(MyGeneralFemModel).Stages(i).d.IncludePileWeight = CBX_PileWeight.SelectedIndex
+            For i = 0 To CountryLookup.DesignSections(MyGeneralFemModel).Stages.Count - 1
+                CountryLookup.DesignSections(MyGeneralFemModel).Stages(i).d.IncludePileWeight = CBX_PileWeight.SelectedIndex
             Next
-            DesignSections(MyGeneralFemModel).CalculateAllLoads()
-            ExamineAllLinks(MyGeneralFemModel, DesignSections())
+            CountryLookup.DesignSections(MyGeneralFemModel).CalculateAllLoads()
+            SummaryTableBuilder.ExamineAllLinks(MyGeneralFemModel, CountryLookup.DesignSections())
 
             'applying the same loads to all sections
             If CHK_ApplyAllSections.Checked Then
-                For i = 0 To DesignSections.GetUpperBound(0)
+                For i = 0 To CountryLookup.DesignSections.GetUpperBound(0)
 
-                    If DesignSections(i).Anchors3(0).MyLoads Is Nothing Then
-                        DesignSections(i).Anchors3(0).MyLoads = New Loads.LoadGroup
+                    If CountryLookup.DesignSections(i).Anchors3(0).MyLoads Is Nothing Then
+                        CountryLookup.DesignSections(i).Anchors3(0).MyLoads = New Loads.LoadGroup
                     End If
-                    MyLOADGROUP.CopyTo(DesignSections(i).Anchors3(0).MyLoads)
-                    For j = 0 To DesignSections(i).Stages.Count - 1
-                        DesignSections(i).Stages(j).d.IncludePileWeight = CBX_PileWeight.SelectedIndex
+                    MyLOADGROUP.CopyTo(CountryLookup.DesignSections(i).Anchors3(0).MyLoads)
+                    For j = 0 To CountryLookup.DesignSections(i).Stages.Count - 1
+                        CountryLookup.DesignSections(i).Stages(j).d.IncludePileWeight = CBX_PileWeight.SelectedIndex
                     Next
-                    DesignSections(i).CalculateAllLoads()
+                    CountryLookup.DesignSections(i).CalculateAllLoads()
 
                 Next
 
@@ -67,11 +67,11 @@ Partial Public Class FRM_LoadGroup
 
         If GetVals = True Then
             GetBasicFRM(MainLoadGroup, PID)
-            For i = 0 To DesignSections(MyGeneralFemModel).Stages.Count - 1
-                DesignSections(MyGeneralFemModel).Stages(i).d.IncludePileWeight = CBX_PileWeight.SelectedIndex
+            For i = 0 To CountryLookup.DesignSections(MyGeneralFemModel).Stages.Count - 1
+                CountryLookup.DesignSections(MyGeneralFemModel).Stages(i).d.IncludePileWeight = CBX_PileWeight.SelectedIndex
             Next
-            DesignSections(MyGeneralFemModel).CalculateAllLoads()
-            ExamineAllLinks(MyGeneralFemModel, DesignSections())
+            CountryLookup.DesignSections(MyGeneralFemModel).CalculateAllLoads()
+            SummaryTableBuilder.ExamineAllLinks(MyGeneralFemModel, CountryLookup.DesignSections())
         End If
     End Sub
     Private Sub SetupBasicFrm(ByRef MY_LOADGROUP As Object, ByRef PID As Integer)
@@ -90,21 +90,21 @@ Partial Public Class FRM_LoadGroup
         End If
 
         PNL_Location.Visible = False
-        LBL_XUnit.Text = GeneralInfo.PAN
-        LBL_YUnit.Text = GeneralInfo.PAN
-        LBL_FxUnit.Text = GeneralInfo.B
-        LBL_FzUnit.Text = GeneralInfo.B
-        LBL_FyUnit.Text = GeneralInfo.B
+        LBL_XUnit.Text = MOD_3D_Project.GeneralInfo.PAN
+        LBL_YUnit.Text = MOD_3D_Project.GeneralInfo.PAN
+        LBL_FxUnit.Text = MOD_3D_Project.GeneralInfo.B
+        LBL_FzUnit.Text = MOD_3D_Project.GeneralInfo.B
+        LBL_FyUnit.Text = MOD_3D_Project.GeneralInfo.B
 
-        LBL_MyUnit.Text = GeneralInfo.R
-        LBL_MxUnit.Text = GeneralInfo.R
-        COL_Fz.HeaderText = COL_Fz.HeaderText + "" + GeneralInfo.B + "]"
-        COL_Fy.HeaderText = COL_Fy.HeaderText + "" + GeneralInfo.B + "]"
-        COL_Fx.HeaderText = COL_Fx.HeaderText + "" + GeneralInfo.B + "]"
-        COL_Mxx.HeaderText = COL_Mxx.HeaderText + "" + GeneralInfo.R + "]"
-        COL_Myy.HeaderText = COL_Myy.HeaderText + "" + GeneralInfo.R + "]"
+        LBL_MyUnit.Text = MOD_3D_Project.GeneralInfo.R
+        LBL_MxUnit.Text = MOD_3D_Project.GeneralInfo.R
+        COL_Fz.HeaderText = COL_Fz.HeaderText + "" + MOD_3D_Project.GeneralInfo.B + "]"
+        COL_Fy.HeaderText = COL_Fy.HeaderText + "" + MOD_3D_Project.GeneralInfo.B + "]"
+        COL_Fx.HeaderText = COL_Fx.HeaderText + "" + MOD_3D_Project.GeneralInfo.B + "]"
+        COL_Mxx.HeaderText = COL_Mxx.HeaderText + "" + MOD_3D_Project.GeneralInfo.R + "]"
+        COL_Myy.HeaderText = COL_Myy.HeaderText + "" + MOD_3D_Project.GeneralInfo.R + "]"
 
-        CBX_PileWeight.SelectedIndex = DesignSections(MyGeneralFemModel).Stages(DesignSections(MyGeneralFemModel).CurrentStage).d.IncludePileWeight
+        CBX_PileWeight.SelectedIndex = CountryLookup.DesignSections(MyGeneralFemModel).Stages(CountryLookup.DesignSections(MyGeneralFemModel).CurrentStage).d.IncludePileWeight
 
     End Sub
     Private Sub GetBasicFRM(ByRef MY_LOADGROUP As Object, ByRef PID As Integer)
@@ -132,8 +132,8 @@ Partial Public Class FRM_LoadGroup
         'copy the results to the original LoadGroup
         MyLOADGROUP.CopyTo(MY_LOADGROUP)
 
-        For i = 0 To DesignSections(MyGeneralFemModel).Stages.Count - 1
-            DesignSections(MyGeneralFemModel).Stages(i).d.IncludePileWeight = CBX_PileWeight.SelectedIndex
+        For i = 0 To CountryLookup.DesignSections(MyGeneralFemModel).Stages.Count - 1
+            CountryLookup.DesignSections(MyGeneralFemModel).Stages(i).d.IncludePileWeight = CBX_PileWeight.SelectedIndex
         Next
     End Sub
     Private Sub UpdateLoadTypes(ByRef cbxloadtype As ComboBox)
@@ -173,7 +173,7 @@ Partial Public Class FRM_LoadGroup
                 B.Item(4, i).Value = A.Mx(i)
                 B.Item(5, i).Value = A.My(i)
 
-                B.Rows(i).HeaderCell.Value = DesignSections(MyGeneralFemModel).Stages(i).Name
+                B.Rows(i).HeaderCell.Value = CountryLookup.DesignSections(MyGeneralFemModel).Stages(i).Name
 
             Next
         End If
@@ -230,7 +230,7 @@ Partial Public Class FRM_LoadGroup
     Private Sub TXT_F_Validating(sender As Object, e As ComponentModel.CancelEventArgs) Handles TXT_Fx.Validating, TXT_FZ.Validating, TXT_Mx.Validating
         Try
 
-            ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
 
         Catch ex As Exception
             e.Cancel = True

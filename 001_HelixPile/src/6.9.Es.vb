@@ -22,13 +22,13 @@ Friend Class CircularSection
 
     Public Overrides Function CheckMaterialIndexes()
 
-        TimberId = Math.Min(TimberId, Project3D.Timbers.GetUpperBound(BinaryResources.GetInt(1)))
+        TimberId = Math.Min(TimberId, CountryLookup.Project3D.Timbers.GetUpperBound(BinaryResources.GetInt(1)))
 
     End Function
 
     Public Overrides Function getE()
 
-        Return Project3D.Timbers(TimberId).E
+        Return CountryLookup.Project3D.Timbers(TimberId).E
 
     End Function
     Public Overrides Function getI(Optional ByVal t As Single = 1,
@@ -39,7 +39,7 @@ Friend Class CircularSection
 
         If multiflag Then
             Dim DDI As Single
-            DDI = t * (Diameter - NonHelicalSections(extflag).D) + NonHelicalSections(extflag).D
+            DDI = t * (Diameter - CountryLookup.NonHelicalSections(extflag).D) + CountryLookup.NonHelicalSections(extflag).D
             getI = BinaryResources.GetDouble(10) * DDI ^ BinaryResources.GetDouble(15) / BinaryResources.GetDouble(244)
         Else
             getI = Ieq
@@ -59,7 +59,7 @@ Friend Class CircularSection
         If multiflag Then
             Dim DDI As Single
 
-            DDI = t * (Diameter - NonHelicalSections(extflag).D) + NonHelicalSections(extflag).D
+            DDI = t * (Diameter - CountryLookup.NonHelicalSections(extflag).D) + CountryLookup.NonHelicalSections(extflag).D
 
             getA = BinaryResources.GetDouble(10) * DDI ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15)
         Else
@@ -80,7 +80,7 @@ Friend Class CircularSection
         If multiflag Then
             Dim DDI As Single
 
-            DDI = t * (Diameter - NonHelicalSections(extflag).D) + NonHelicalSections(extflag).D
+            DDI = t * (Diameter - CountryLookup.NonHelicalSections(extflag).D) + CountryLookup.NonHelicalSections(extflag).D
 
             getAbearing = BinaryResources.GetDouble(10) * DDI ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15)
         Else
@@ -99,8 +99,8 @@ Friend Class CircularSection
                                            Optional ByRef pitch As Object = 0)
 
         If onlyconcrete Then
-            getOmega = BinaryResources.GetDouble(194) * Math.Atan((NonHelicalSections(extflag).D - Diameter) /
-                                          BinaryResources.GetInt(3) / (GeneralInfo.MeterConversion * pitch))
+            getOmega = BinaryResources.GetDouble(194) * Math.Atan((CountryLookup.NonHelicalSections(extflag).D - Diameter) /
+                                          BinaryResources.GetInt(3) / (MOD_3D_Project.GeneralInfo.MeterConversion * pitch))
         Else
             getOmega = BinaryResources.GetInt(1)
         End If
@@ -123,7 +123,7 @@ Friend Class CircularSection
     End Function
     Public Function getMass()
 
-        Return BinaryResources.GetDouble(10) * Diameter ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15) * Project3D.Timbers(TimberId).g / (DesignSections(BinaryResources.GetInt(1)).Water.g * DesignSections(BinaryResources.GetInt(1)).ProjectInfo.v)
+        Return BinaryResources.GetDouble(10) * Diameter ^ BinaryResources.GetDouble(11) / BinaryResources.GetDouble(15) * CountryLookup.Project3D.Timbers(TimberId).g / (MOD_3D_Project.DesignSections(BinaryResources.GetInt(1)).Water.g * MOD_3D_Project.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.v)
 
     End Function
 
@@ -140,7 +140,7 @@ Friend Class CircularSection
 
 
         If multiflag Then
-            getD = CSng(t * (Diameter - NonHelicalSections(extflag).D) + NonHelicalSections(extflag).D)
+            getD = CSng(t * (Diameter - CountryLookup.NonHelicalSections(extflag).D) + CountryLookup.NonHelicalSections(extflag).D)
 
         Else
             getD = Diameter
@@ -154,7 +154,7 @@ Friend Class CircularSection
 
 
         If multiflag Then
-            getDside = CSng(t * (Diameter - NonHelicalSections(extflag).D) + NonHelicalSections(extflag).D)
+            getDside = CSng(t * (Diameter - CountryLookup.NonHelicalSections(extflag).D) + CountryLookup.NonHelicalSections(extflag).D)
 
         Else
             getDside = Diameter
@@ -184,7 +184,7 @@ Friend Class CircularSection
 
 
         If multiflag Then
-            Dim ddext As Single = t * (Diameter - NonHelicalSections(extflag).D) + NonHelicalSections(extflag).D
+            Dim ddext As Single = t * (Diameter - CountryLookup.NonHelicalSections(extflag).D) + CountryLookup.NonHelicalSections(extflag).D
             getPerimeter = BinaryResources.GetDouble(10) * ddext
         Else
             getPerimeter = base
@@ -241,9 +241,9 @@ Friend Class CircularSection
 
         If isextsec Then
 
-            CircSideGraphics.inputDrawdata(Xp, Yp, Zp, Diameter * GeneralInfo.SectionFactor, angZS, angXS, angYS, BinaryResources.GetInt(0) <> 0, NonHelicalSections(extflag).A * GeneralInfo.SectionFactor)
+            CircSideGraphics.inputDrawdata(Xp, Yp, Zp, Diameter * MOD_3D_Project.GeneralInfo.SectionFactor, angZS, angXS, angYS, BinaryResources.GetInt(0) <> 0, CountryLookup.NonHelicalSections(extflag).A * MOD_3D_Project.GeneralInfo.SectionFactor)
         Else
-            CircSideGraphics.inputDrawdata(Xp, Yp, Zp, Diameter * GeneralInfo.SectionFactor, angZS, angXS, angYS, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1))
+            CircSideGraphics.inputDrawdata(Xp, Yp, Zp, Diameter * MOD_3D_Project.GeneralInfo.SectionFactor, angZS, angXS, angYS, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1))
 
         End If
 
@@ -260,7 +260,7 @@ Friend Class CircularSection
         x.WriteElementString("sectiontype", SectionType)
 
         'Units System to write
-        x.WriteElementString("unitsystem", Project3D.GeneralInfo.UnitSystem)
+        x.WriteElementString("unitsystem", CountryLookup.Project3D.GeneralInfo.UnitSystem)
         x.WriteElementString("name", Name)
 
         x.WriteElementString("D", Diameter)
@@ -363,7 +363,7 @@ Friend Class CircularSection
             txt = "Wa:"
 
         ElseIf opt = BinaryResources.GetInt(2) Then
-            txt = "Es:" & Diameter & GeneralInfo.LengthUnit
+            txt = "Es:" & Diameter & MOD_3D_Project.GeneralInfo.LengthUnit
         End If
 
 
@@ -424,7 +424,7 @@ Friend Class CircularSection
 
         Dim vertices(BinaryResources.GetInt(33) - 1) As System.Single
 
-        Dim ddleng As Double = Diameter * GeneralInfo.SectionFactor
+        Dim ddleng As Double = Diameter * MOD_3D_Project.GeneralInfo.SectionFactor
 
         For k = BinaryResources.GetInt(0) To BinaryResources.GetInt(77) Step BinaryResources.GetInt(0)
 
@@ -541,7 +541,7 @@ Friend Class CircularSection
 
         Dim vertices(BinaryResources.GetInt(33) - 1) As System.Single
 
-        Dim ddleng As Double = Diameter * GeneralInfo.SectionFactor + Sp / BinaryResources.GetInt(3)
+        Dim ddleng As Double = Diameter * MOD_3D_Project.GeneralInfo.SectionFactor + Sp / BinaryResources.GetInt(3)
 
         For k = BinaryResources.GetInt(0) To BinaryResources.GetInt(77) Step BinaryResources.GetInt(0)
 

@@ -104,7 +104,7 @@ Partial Module AlignmentModule
                 Select Case xmlnode.LocalName
                     Case "RoadSupportDepths"
                         Dim obj As New List(Of Integer)
-                        Call ReadIntegerListFromXML(xmlnode, obj)
+                        Call XmlStore.ReadIntegerListFromXML(xmlnode, obj)
                         final.Add(obj)
                 End Select
             Next

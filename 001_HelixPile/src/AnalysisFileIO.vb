@@ -417,15 +417,15 @@ Module AnalysisFileIO
                     result.PYpileRES(display).DX = CDbl(parts(0))
                     result.PYpileRES(display).DZ = CDbl(parts(1))
                     result.PYpileRES(display).x = CDbl(parts(2))
-                    result.PYpileRES(display).DX *= GeneralInfo.z
-                    result.PYpileRES(display).DZ *= GeneralInfo.z
+                    result.PYpileRES(display).DX *= MOD_3D_Project.GeneralInfo.z
+                    result.PYpileRES(display).DZ *= MOD_3D_Project.GeneralInfo.z
                     display += 1
                 Else
                     result.PYpileRES(display).DX = CDbl(parts(0)) * Math.Cos(angle * (-2) * Math.PI / 180) + CDbl(parts(1)) * Math.Sin(angle * (-2) * Math.PI / 180)
                     result.PYpileRES(display).DZ = CDbl(parts(1)) * Math.Cos(angle * (-2) * Math.PI / 180) + CDbl(parts(0)) * Math.Sin(angle * (-2) * Math.PI / 180)
                     result.PYpileRES(display).x = CDbl(parts(2))
-                    result.PYpileRES(display).DX *= GeneralInfo.z
-                    result.PYpileRES(display).DZ *= GeneralInfo.z
+                    result.PYpileRES(display).DX *= MOD_3D_Project.GeneralInfo.z
+                    result.PYpileRES(display).DZ *= MOD_3D_Project.GeneralInfo.z
                     display += 1
                 End If
             End While
@@ -497,7 +497,7 @@ Module AnalysisFileIO
                 Dim line As String = forceReader.ReadLine()
                 parts = line.Split(New String() {"       ", " "}, StringSplitOptions.RemoveEmptyEntries)
                 points(display).ForceValue = CDbl(parts(0))
-                points(display).Displacement = CDbl(parts(1)) / GeneralInfo.x
+                points(display).Displacement = CDbl(parts(1)) / MOD_3D_Project.GeneralInfo.x
                 display += 1
             End While
             forceReader.Dispose()
@@ -574,9 +574,9 @@ Module AnalysisFileIO
                 result.PYpileRES(display).DX = Math.Round(result.PYpileRES(display).DX, 12)
                 result.PYpileRES(display).DY = Math.Round(result.PYpileRES(display).DY, 12)
                 result.PYpileRES(display).DZ = Math.Round(result.PYpileRES(display).DZ, 12)
-                result.PYpileRES(display).DX *= GeneralInfo.z
-                result.PYpileRES(display).DY *= GeneralInfo.z
-                result.PYpileRES(display).DZ *= GeneralInfo.z
+                result.PYpileRES(display).DX *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileRES(display).DY *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileRES(display).DZ *= MOD_3D_Project.GeneralInfo.z
                 display += 1
             End While
             reader.Dispose()
@@ -626,9 +626,9 @@ Module AnalysisFileIO
                 result.PYpileRES(display).DX = Math.Round(result.PYpileRES(display).DX, 12)
                 result.PYpileRES(display).DY = Math.Round(result.PYpileRES(display).DY, 12)
                 result.PYpileRES(display).DZ = Math.Round(result.PYpileRES(display).DZ, 12)
-                result.PYpileRES(display).DX *= GeneralInfo.z
-                result.PYpileRES(display).DY *= GeneralInfo.z
-                result.PYpileRES(display).DZ *= GeneralInfo.z
+                result.PYpileRES(display).DX *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileRES(display).DY *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileRES(display).DZ *= MOD_3D_Project.GeneralInfo.z
                 display += 1
             End While
             reader.Dispose()
@@ -655,9 +655,9 @@ Module AnalysisFileIO
                 result.PYpileResultLists(stepIndex)(display).DX = Math.Round(result.PYpileResultLists(stepIndex)(display).DX, 12)
                 result.PYpileResultLists(stepIndex)(display).DY = Math.Round(result.PYpileResultLists(stepIndex)(display).DY, 12)
                 result.PYpileResultLists(stepIndex)(display).DZ = Math.Round(result.PYpileResultLists(stepIndex)(display).DZ, 12)
-                result.PYpileResultLists(stepIndex)(display).DX *= GeneralInfo.z
-                result.PYpileResultLists(stepIndex)(display).DY *= GeneralInfo.z
-                result.PYpileResultLists(stepIndex)(display).DZ *= GeneralInfo.z
+                result.PYpileResultLists(stepIndex)(display).DX *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileResultLists(stepIndex)(display).DY *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileResultLists(stepIndex)(display).DZ *= MOD_3D_Project.GeneralInfo.z
                 display += 1
             End While
             reader.Dispose()
@@ -684,9 +684,9 @@ Module AnalysisFileIO
                 result.PYpileResultLists(stepIndex)(display).DX = Math.Round(result.PYpileResultLists(stepIndex)(display).DX, 12)
                 result.PYpileResultLists(stepIndex)(display).DY = Math.Round(result.PYpileResultLists(stepIndex)(display).DY, 12)
                 result.PYpileResultLists(stepIndex)(display).DZ = Math.Round(result.PYpileResultLists(stepIndex)(display).DZ, 12)
-                result.PYpileResultLists(stepIndex)(display).DX *= GeneralInfo.z
-                result.PYpileResultLists(stepIndex)(display).DY *= GeneralInfo.z
-                result.PYpileResultLists(stepIndex)(display).DZ *= GeneralInfo.z
+                result.PYpileResultLists(stepIndex)(display).DX *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileResultLists(stepIndex)(display).DY *= MOD_3D_Project.GeneralInfo.z
+                result.PYpileResultLists(stepIndex)(display).DZ *= MOD_3D_Project.GeneralInfo.z
                 display += 1
             End While
             reader.Dispose()

@@ -63,21 +63,21 @@ Partial Module AnchorModule
                     Case gh.FacingStrength
                         FacingStrength = xmlNode.InnerText
                     Case gh.IsActive
-                        ReadBooleanArrayFromXML(xmlNode, IsActive)
+                        XmlStore.ReadBooleanArrayFromXML(xmlNode, IsActive)
                     Case gh.RF_I
-                        ReadDoubleArrayFromXML(xmlNode, ReinforcementForceI)
+                        XmlStore.ReadDoubleArrayFromXML(xmlNode, ReinforcementForceI)
                     Case gh.RF_C
-                        ReadDoubleArrayFromXML(xmlNode, ReinforcementForceC)
+                        XmlStore.ReadDoubleArrayFromXML(xmlNode, ReinforcementForceC)
                     Case gh.RF_D
-                        ReadDoubleArrayFromXML(xmlNode, ReinforcementForceD)
+                        XmlStore.ReadDoubleArrayFromXML(xmlNode, ReinforcementForceD)
                     Case gh.UseCapacityLoss
-                        ReadBooleanArrayFromXML(xmlNode, UseCapacityLoss)
+                        XmlStore.ReadBooleanArrayFromXML(xmlNode, UseCapacityLoss)
                     Case gh.CapLoss
-                        ReadDoubleArrayFromXML(xmlNode, CapLoss)
+                        XmlStore.ReadDoubleArrayFromXML(xmlNode, CapLoss)
                     Case gh.UseCustomCap
-                        ReadBooleanArrayFromXML(xmlNode, UseCustomCap)
+                        XmlStore.ReadBooleanArrayFromXML(xmlNode, UseCustomCap)
                     Case gh.CustomCap
-                        ReadDoubleArrayFromXML(xmlNode, CustomCap)
+                        XmlStore.ReadDoubleArrayFromXML(xmlNode, CustomCap)
                 End Select
             Next
         End Sub

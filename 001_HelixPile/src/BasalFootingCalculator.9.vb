@@ -13,7 +13,7 @@ Partial Module BasalFootingCalculator
         Dim i As Integer, Z As Double, ZwD As Double, ZEnd As Double
         Dim IndexHolder As Integer = -1
         Dim frictionArr() As Double, cArr() As Double, zArr() As Double
-        Dim SoLa As SoilLayer2
+        Dim SoLa As EarthPressure.SoilLayer2
         Dim Iup As Integer 'This is the outside L or R variable
         Dim tmp2 As Integer
         Dim BottomLoc As Double
@@ -24,7 +24,7 @@ Partial Module BasalFootingCalculator
         Dim YL As Double = Math.Max(bdry.LeftSurface(tmp2).Y, bdry.RightSurface(BinaryResources.GetInt(1)).Y)
         Dim YR As Double = Math.Min(bdry.LeftSurface(tmp2).Y, bdry.RightSurface(BinaryResources.GetInt(1)).Y)
         Dim ExLength As Double = YL - YR 'Excavation Length
-        Dim psl As SoilLayer2 = New SoilLayer2(BinaryResources.GetInt(1) <> 0) ' Hold the current soil data
+        Dim psl As EarthPressure.SoilLayer2 = New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0) ' Hold the current soil data
         Call bdry.GetLeftRightWaterElev(ZwD, ZEnd, scrnB.RES.x) 'ZwD is a dummy variable here
 
         'Does an Excavation Exist on either side?

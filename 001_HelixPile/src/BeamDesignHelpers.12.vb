@@ -147,21 +147,21 @@ Partial Module BeamDesignHelpers
         End Function
 
         Public Sub FromString(ByRef s As String, ByRef spr As String, ByRef v As Double, ByRef cnt As Integer)
-            Name = GetTextToCharNew(s, cnt, spr)
-            Type = GetTextToCharNew(s, cnt, vbCr)          'added for transition detection
-            Width = GetTextToCharNew(s, cnt, spr)
-            BendingType = GetTextToCharNew(s, cnt, spr)
-            eccMin = GetTextToCharNew(s, cnt, spr)      'changed for v3 
-            eccPercent = GetTextToCharNew(s, cnt, spr)
-            Length = GetTextToCharNew(s, cnt, spr)
-            VerticalLength = GetTextToCharNew(s, cnt, spr)
-            Radius = GetTextToCharNew(s, cnt, spr)
-            RadiusType = GetTextToCharNew(s, cnt, spr)
-            SectionIndex = GetTextToCharNew(s, cnt, spr)
-            StiffModifyConc = GetTextToCharNew(s, cnt, spr)
-            StiffModifySteel = GetTextToCharNew(s, cnt, vbCr)
+            Name = UnitConversions.GetTextToCharNew(s, cnt, spr)
+            Type = UnitConversions.GetTextToCharNew(s, cnt, vbCr)          'added for transition detection
+            Width = UnitConversions.GetTextToCharNew(s, cnt, spr)
+            BendingType = UnitConversions.GetTextToCharNew(s, cnt, spr)
+            eccMin = UnitConversions.GetTextToCharNew(s, cnt, spr)      'changed for v3 
+            eccPercent = UnitConversions.GetTextToCharNew(s, cnt, spr)
+            Length = UnitConversions.GetTextToCharNew(s, cnt, spr)
+            VerticalLength = UnitConversions.GetTextToCharNew(s, cnt, spr)
+            Radius = UnitConversions.GetTextToCharNew(s, cnt, spr)
+            RadiusType = UnitConversions.GetTextToCharNew(s, cnt, spr)
+            SectionIndex = UnitConversions.GetTextToCharNew(s, cnt, spr)
+            StiffModifyConc = UnitConversions.GetTextToCharNew(s, cnt, spr)
+            StiffModifySteel = UnitConversions.GetTextToCharNew(s, cnt, vbCr)
             If v >= 7.2 Then
-                UseHydraulicWalers = GetTextToCharNew(s, cnt, vbCr)
+                UseHydraulicWalers = UnitConversions.GetTextToCharNew(s, cnt, vbCr)
             End If
         End Sub
 

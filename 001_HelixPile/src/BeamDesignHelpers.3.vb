@@ -21,11 +21,11 @@ Partial Module BeamDesignHelpers
         End If
     End Sub
     Public Sub ReadwalebeamResults(ByRef walebeams As List(Of LoadRecord), ByRef nwaleBeams As Integer, ByRef s As String, ByRef currentprogress As Double, ByRef stext As String, ByRef myint As Integer)
-        ReadFileLineAndResetN(s, myint, nwaleBeams)
-        Call GetTextToCharNew(s, nwaleBeams, ChrW(BinaryResources.GetInt(24)))
-        ReadFileLineAndResetN(s, myint, nwaleBeams)
+        UnitConversions.ReadFileLineAndResetN(s, myint, nwaleBeams)
+        Call UnitConversions.GetTextToCharNew(s, nwaleBeams, ChrW(BinaryResources.GetInt(24)))
+        UnitConversions.ReadFileLineAndResetN(s, myint, nwaleBeams)
         Dim i As Integer, numberOfWaleBeams As Integer
-        numberOfWaleBeams = CInt(GetTextToCharNew(s, nwaleBeams, ChrW(BinaryResources.GetInt(24))))
+        numberOfWaleBeams = CInt(UnitConversions.GetTextToCharNew(s, nwaleBeams, ChrW(BinaryResources.GetInt(24))))
         If numberOfWaleBeams >= 0 Then
             For i = 0 To numberOfWaleBeams
                 ReadWalebeamResultsTable(walebeams(i), nwaleBeams, s, currentprogress, stext, myint)
@@ -34,8 +34,8 @@ Partial Module BeamDesignHelpers
     End Sub
     Public Sub WalebeamsFromString(ByRef s As String, ByRef walebeams As List(Of LoadRecord), ByRef mylayertext As String, ByRef currentprogress As Double, ByRef n As Integer, ByRef SoilLayers As SummaryTableBuilder.DesignSection)
         Dim i As Integer, numberOfWaleBeams As Integer
-        GetTextToCharNew(s, n)
-        numberOfWaleBeams = CInt(GetTextToCharNew(s, n))
+        UnitConversions.GetTextToCharNew(s, n)
+        numberOfWaleBeams = CInt(UnitConversions.GetTextToCharNew(s, n))
         walebeams.Clear()
         If numberOfWaleBeams >= 0 Then
             For i = 0 To numberOfWaleBeams
@@ -43,7 +43,7 @@ Partial Module BeamDesignHelpers
                 walebeams(i).FromString(s, n, mylayertext, currentprogress)
             Next i
         End If
-        GetTextToCharNew(s, n)
+        UnitConversions.GetTextToCharNew(s, n)
     End Sub
 
     Public Function WalebeamsToString(ByRef walebeams As List(Of LoadRecord), ByRef s As String, ByVal currentprogress As Double) As String

@@ -260,33 +260,33 @@ Partial Module BeamDesignHelpers
             End If
         End Function
         Public Sub FromString(ByRef txt As String, ByRef position As Integer, ByRef sep As String, ByRef Version As Double)
-            Me.Name = GetTextToCharNew(txt, position, sep)
-            Me.PositionX = GetTextToCharNew(txt, position, sep)
-            Me.PositionZ = GetTextToCharNew(txt, position, sep)
-            Me.Angle = GetTextToCharNew(txt, position, sep)
-            Me.TypeUnbracedY = GetTextToCharNew(txt, position, sep)
-            Me.LunbracedY = GetTextToCharNew(txt, position, sep)
-            Me.LuserY = GetTextToCharNew(txt, position, sep)
-            Me.Ntype = GetTextToCharNew(txt, position, sep)
-            Me.Npercent = GetTextToCharNew(txt, position, sep)
-            Me.Nuser = GetTextToCharNew(txt, position, sep)
-            Me.BaseType = GetTextToCharNew(txt, position, sep)
-            Me.IsPointLoad = GetTextToCharNew(txt, position, sep)
-            Me.Index = GetTextToCharNew(txt, position, sep)
+            Me.Name = UnitConversions.GetTextToCharNew(txt, position, sep)
+            Me.PositionX = UnitConversions.GetTextToCharNew(txt, position, sep)
+            Me.PositionZ = UnitConversions.GetTextToCharNew(txt, position, sep)
+            Me.Angle = UnitConversions.GetTextToCharNew(txt, position, sep)
+            Me.TypeUnbracedY = UnitConversions.GetTextToCharNew(txt, position, sep)
+            Me.LunbracedY = UnitConversions.GetTextToCharNew(txt, position, sep)
+            Me.LuserY = UnitConversions.GetTextToCharNew(txt, position, sep)
+            Me.Ntype = UnitConversions.GetTextToCharNew(txt, position, sep)
+            Me.Npercent = UnitConversions.GetTextToCharNew(txt, position, sep)
+            Me.Nuser = UnitConversions.GetTextToCharNew(txt, position, sep)
+            Me.BaseType = UnitConversions.GetTextToCharNew(txt, position, sep)
+            Me.IsPointLoad = UnitConversions.GetTextToCharNew(txt, position, sep)
+            Me.Index = UnitConversions.GetTextToCharNew(txt, position, sep)
             If Version >= 214 Then
-                Me.tempXface = GetTextToCharNew(txt, position, sep)
+                Me.tempXface = UnitConversions.GetTextToCharNew(txt, position, sep)
             End If
-            Me.Wallindex = GetTextToCharNew(txt, position, sep)
-            Me.Supportindex = GetTextToCharNew(txt, position, ChrW(24))
+            Me.Wallindex = UnitConversions.GetTextToCharNew(txt, position, sep)
+            Me.Supportindex = UnitConversions.GetTextToCharNew(txt, position, ChrW(24))
             Dim ncur As Integer
-            ncur = GetTextToCharNew(txt, position, ChrW(24))
+            ncur = UnitConversions.GetTextToCharNew(txt, position, ChrW(24))
             ResetInputStages(ncur)
             Dim ii As Integer
             For ii = 0 To ncur
-                IsActive(ii) = GetTextToCharNew(txt, position, ChrW(24))
+                IsActive(ii) = UnitConversions.GetTextToCharNew(txt, position, ChrW(24))
             Next
             If Version >= 840 Then
-                Dim str As String = GetTextToCharNew(txt, position, ChrW(24))
+                Dim str As String = UnitConversions.GetTextToCharNew(txt, position, ChrW(24))
                 Select Case str.ToUpper
                     Case "MANUAL" : Me.WalerSectionType = 0
                     Case "AUTOMATIC : HE-B" : Me.WalerSectionType = 1

@@ -51,42 +51,42 @@ Partial Module BeamDrawing
         Public Sub FromString(ByRef SourceString As String, ByRef Separator As String, ByRef _CADObjectVersionNumber As Double, ByRef i1 As Integer)
 
             Dim i As Integer
-            GetTextToCharNew(SourceString, i1)
-            Me.Name = GetTextToCharNew(SourceString, i1)
+            UnitConversions.GetTextToCharNew(SourceString, i1)
+            Me.Name = UnitConversions.GetTextToCharNew(SourceString, i1)
 
-            Me.WallIndex = CInt(GetTextToCharNew(SourceString, i1, Separator, True))
-            Me.XPosition = CDbl(GetTextToCharNew(SourceString, i1, Separator, True))
-
-
-            Me.Xoff = CDbl(GetTextToCharNew(SourceString, i1, Separator, True))
+            Me.WallIndex = CInt(UnitConversions.GetTextToCharNew(SourceString, i1, Separator, True))
+            Me.XPosition = CDbl(UnitConversions.GetTextToCharNew(SourceString, i1, Separator, True))
 
 
-            Me.Top = CDbl(GetTextToCharNew(SourceString, i1, Separator, True))
-            Me.Bottom = CDbl(GetTextToCharNew(SourceString, i1, Separator, True))
-            Me.Left = CDbl(GetTextToCharNew(SourceString, i1, Separator, True))
-            Me.PositionOption = CInt(GetTextToCharNew(SourceString, i1, Separator, True))
+            Me.Xoff = CDbl(UnitConversions.GetTextToCharNew(SourceString, i1, Separator, True))
 
 
-            Me.FIX_ROT_bot = CBool(GetTextToCharNew(SourceString, i1, Separator, True))
-            Me.FIX_ROT_top = CBool(GetTextToCharNew(SourceString, i1, Separator, True))
+            Me.Top = CDbl(UnitConversions.GetTextToCharNew(SourceString, i1, Separator, True))
+            Me.Bottom = CDbl(UnitConversions.GetTextToCharNew(SourceString, i1, Separator, True))
+            Me.Left = CDbl(UnitConversions.GetTextToCharNew(SourceString, i1, Separator, True))
+            Me.PositionOption = CInt(UnitConversions.GetTextToCharNew(SourceString, i1, Separator, True))
 
-            Me.FIX_TR_bot = CBool(GetTextToCharNew(SourceString, i1, Separator, True))
-            Me.FIX_TR_top = CBool(GetTextToCharNew(SourceString, i1))
+
+            Me.FIX_ROT_bot = CBool(UnitConversions.GetTextToCharNew(SourceString, i1, Separator, True))
+            Me.FIX_ROT_top = CBool(UnitConversions.GetTextToCharNew(SourceString, i1, Separator, True))
+
+            Me.FIX_TR_bot = CBool(UnitConversions.GetTextToCharNew(SourceString, i1, Separator, True))
+            Me.FIX_TR_top = CBool(UnitConversions.GetTextToCharNew(SourceString, i1))
 
             If _CADObjectVersionNumber >= BinaryResources.GetDouble(215) Then
-                Me.IsSlave = CBool(GetTextToCharNew(SourceString, i1))
+                Me.IsSlave = CBool(UnitConversions.GetTextToCharNew(SourceString, i1))
             Else
                 Me.IsSlave = False
             End If
 
 
-            Dim iNumOfBaseWallStages As Integer = CInt(GetTextToCharNew(SourceString, i1))
+            Dim iNumOfBaseWallStages As Integer = CInt(UnitConversions.GetTextToCharNew(SourceString, i1))
             If iNumOfBaseWallStages >= 0 Then
                 ReDim IsActive(iNumOfBaseWallStages)
                 ReDim WallProperty(iNumOfBaseWallStages)
                 For i = 0 To iNumOfBaseWallStages
-                    IsActive(i) = CBool(GetTextToCharNew(SourceString, i1, Separator, True))
-                    WallProperty(i) = CInt(GetTextToCharNew(SourceString, i1))
+                    IsActive(i) = CBool(UnitConversions.GetTextToCharNew(SourceString, i1, Separator, True))
+                    WallProperty(i) = CInt(UnitConversions.GetTextToCharNew(SourceString, i1))
                 Next i
             Else
                 Try
@@ -100,11 +100,11 @@ Partial Module BeamDrawing
 
             Me.UseDifferentWallSections = True
             If _CADObjectVersionNumber >= BinaryResources.GetDouble(716) Then
-                Me.UseDifferentWallSections = CBool(GetTextToCharNew(SourceString, i1))
+                Me.UseDifferentWallSections = CBool(UnitConversions.GetTextToCharNew(SourceString, i1))
             End If
 
 
-            GetTextToCharNew(SourceString, i1)
+            UnitConversions.GetTextToCharNew(SourceString, i1)
         End Sub
         Public Sub ResetStages(ByRef iNumberOfStages As Integer)
 

@@ -228,7 +228,7 @@ Partial Friend Module BeamDrawing
                         End If
 
                         roundedRatio = Math.Round(ratioI, 0)
-                        ratioBrush.Color = interpolatedColor(roundedRatio)
+                        ratioBrush.Color = UnitConversions.interpolatedColor(roundedRatio)
 
                     Catch Ex As Exception
                         ratioBrush.Color = Color.Red
@@ -281,7 +281,7 @@ Partial Friend Module BeamDrawing
                     Try
 
                         roundedRatio = Math.Round(element.StressCheck(index, stageIndex), 0)
-                        ratioBrush.Color = interpolatedColor(roundedRatio)
+                        ratioBrush.Color = UnitConversions.interpolatedColor(roundedRatio)
 
                     Catch Ex As Exception
                         ratioBrush.Color = Color.Red
@@ -344,7 +344,7 @@ Partial Friend Module BeamDrawing
                     Try
 
                         roundedRatio = Math.Round(element.StressCheckV(index, stageIndex), 0)
-                        ratioBrush.Color = interpolatedColor(roundedRatio)
+                        ratioBrush.Color = UnitConversions.interpolatedColor(roundedRatio)
 
                     Catch Ex As Exception
                         ratioBrush.Color = Color.Red

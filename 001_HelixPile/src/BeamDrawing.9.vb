@@ -230,8 +230,8 @@ Partial Module BeamDrawing
             w.WriteElementString("FIX_ROT_bot", CStr(FIX_ROT_bot))  'boolean
             w.WriteElementString("FIX_TR_top", CStr(FIX_TR_top))  'boolean
             w.WriteElementString("FIX_TR_bot", CStr(FIX_TR_bot))  'boolean
-            WriteBooleanArrayToXM(w, "IsActive", IsActive, "")  'boolean 
-            WriteIntegerArrayToXML(w, "WallProperty", WallProperty, "")  'integer
+            XmlStore.WriteBooleanArrayToXM(w, "IsActive", IsActive, "")  'boolean 
+            XmlStore.WriteIntegerArrayToXML(w, "WallProperty", WallProperty, "")  'integer
             w.WriteEndElement()
         End Sub
 
@@ -281,9 +281,9 @@ Partial Module BeamDrawing
                     Case "FIX_TR_bot"
                         FIX_TR_bot = CBool(n.InnerText)
                     Case "IsActive"
-                        ReadBooleanArrayFromXML(n, IsActive)
+                        XmlStore.ReadBooleanArrayFromXML(n, IsActive)
                     Case "WallProperty"
-                        ReadIntegerArrayFromXML(n, WallProperty)
+                        XmlStore.ReadIntegerArrayFromXML(n, WallProperty)
                 End Select
             Next
 

@@ -116,9 +116,9 @@ Partial Friend Class BeamElement
         Call SteelSideGraphics.define(PictureBox1, PictureBox1.BackColor, False, lc)
 
         If DD = True Then
-            SteelSideGraphics.inputDrawdata(zG, xi, di, Depth * Project3D.GeneralInfo.x, Beam, CountryLookup.NonHelicalSections(CircularSection).CrossSectionModels(1).D, za1, xi1, La, Project3D.GeneralInfo.x, DD, CountryLookup.NonHelicalSections(CircularSection).D * Project3D.GeneralInfo.x)
+            SteelSideGraphics.inputDrawdata(zG, xi, di, Depth * MOD_3D_Project.Project3D.GeneralInfo.x, Beam, CountryLookup.NonHelicalSections(CircularSection).CrossSectionModels(1).D, za1, xi1, La, MOD_3D_Project.Project3D.GeneralInfo.x, DD, CountryLookup.NonHelicalSections(CircularSection).D * MOD_3D_Project.Project3D.GeneralInfo.x)
         Else
-            SteelSideGraphics.inputDrawdata(zG, xi, di, Depth * Project3D.GeneralInfo.x, Beam, Beam, za1, xi1, La, Project3D.GeneralInfo.x, Not DD, 1)
+            SteelSideGraphics.inputDrawdata(zG, xi, di, Depth * MOD_3D_Project.Project3D.GeneralInfo.x, Beam, Beam, za1, xi1, La, MOD_3D_Project.Project3D.GeneralInfo.x, Not DD, 1)
         End If
         SteelSideGraphics.Draw()
 
@@ -130,7 +130,7 @@ Partial Friend Class BeamElement
         x.WriteAttributeString("ID", ID) 'ID attribute
 
         x.WriteElementString("Type", SectionType) 'Section Type
-        x.WriteElementString("UnitSystem", Project3D.GeneralInfo.UnitSystem) 'Unit System
+        x.WriteElementString("UnitSystem", MOD_3D_Project.Project3D.GeneralInfo.UnitSystem) 'Unit System
 
         x.WriteElementString("Name", Name)      'Name
         x.WriteElementString("DiameterD", Depth)    'Diameter
@@ -195,7 +195,7 @@ Partial Friend Class BeamElement
 
         Beam = section.SteelBeams(0).SteelSection
 
-        SectionConcreteSection.SetFcFy(Project3D.Concrete, Project3D.RebarSteel)
+        SectionConcreteSection.SetFcFy(CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel)
 
         If Beam.E = 0 Then 'Assign E for BM
             Beam.E = CountryLookup.Steel(0).E
@@ -232,7 +232,7 @@ Partial Friend Class BeamElement
 
 
             Dim BM = Beam
-            Call SteelBeamHelpers.CalculateSteelbeamPipe(BM, (-scale * (NonHelicalSections(CircularSectionId).CrossSectionModels.D - Beam.D) + NonHelicalSections(CircularSectionId).CrossSectionModels.D), (-scale * (NonHelicalSections(CircularSectionId).CrossSectionModels.tP - Beam.tP) + NonHelicalSections(CircularSectionId).CrossSectionModels.tP))
+            Call SteelBeamHelpers.CalculateSteelbeamPipe(BM, (-scale * (CountryLookup.NonHelicalSections(CircularSectionId).CrossSectionModels.D - Beam.D) + CountryLookup.NonHelicalSections(CircularSectionId).CrossSectionModels.D), (-scale * (CountryLookup.NonHelicalSections(CircularSectionId).CrossSectionModels.tP - Beam.tP) + CountryLookup.NonHelicalSections(CircularSectionId).CrossSectionModels.tP))
 
 
             getSteelSection = BM

@@ -25,7 +25,7 @@ Partial Friend Class BeamElement
 #Region "sismic input"
 
     Public Overrides Function CheckMaterialIndexes()
-        ConcreteId = Math.Min(ConcreteId, UBound(Project3D.Concrete))
+        ConcreteId = Math.Min(ConcreteId, UBound(CountryLookup.Project3D.Concrete))
     End Function
 
 #End Region
@@ -38,8 +38,8 @@ Partial Friend Class BeamElement
     Public Overrides Function getI(Optional ByVal r As Single = 1, Optional ByVal g As Integer = 0, Optional ByVal RadialDisplacement As Boolean = False)
         Dim rad As Single = Beam.Rotation * Math.PI / 180
         If RadialDisplacement Then
-            Dim A0 As Single = r * (Beam.D - NonHelicalSections(g).D) + NonHelicalSections(g).D
-            Dim k As Single = (r * (-NonHelicalSections(g).tP + Beam.tP)) + NonHelicalSections(g).tP
+            Dim A0 As Single = r * (Beam.D - CountryLookup.NonHelicalSections(g).D) + CountryLookup.NonHelicalSections(g).D
+            Dim k As Single = (r * (-CountryLookup.NonHelicalSections(g).tP + Beam.tP)) + CountryLookup.NonHelicalSections(g).tP
 
             Return Math.PI * (A0 ^ 4) / 64.0 - Math.PI * ((A0 - k * 2) ^ 4) / 64.0
 
@@ -50,8 +50,8 @@ Partial Friend Class BeamElement
     Public Function getIz(Optional ByVal r As Single = 1, Optional ByVal g As Integer = 0, Optional ByVal RadialDisplacement As Boolean = False)
         Dim rad As Single = Math.PI / 2.0 + Beam.Rotation * Math.PI / 180
         If RadialDisplacement Then
-            Dim A0 As Single = r * (Beam.D - NonHelicalSections(g).D) + NonHelicalSections(g).D
-            Dim k As Single = (r * (-NonHelicalSections(g).tP + Beam.tP)) + NonHelicalSections(g).tP
+            Dim A0 As Single = r * (Beam.D - CountryLookup.NonHelicalSections(g).D) + CountryLookup.NonHelicalSections(g).D
+            Dim k As Single = (r * (-CountryLookup.NonHelicalSections(g).tP + Beam.tP)) + CountryLookup.NonHelicalSections(g).tP
 
             Return Math.PI * (A0 ^ 4) / 64.0 - Math.PI * ((A0 - k * 2) ^ 4) / 64.0
 
@@ -62,16 +62,16 @@ Partial Friend Class BeamElement
     Public Overrides Function getA(Optional ByVal bearing As Boolean = False, Optional ByVal r As Single = 1, Optional ByVal g As Integer = 0, Optional ByVal RadialDisplacement As Boolean = False)
         Dim Areaconc As Single = 0
         If RadialDisplacement Then
-            Dim A0 As Single = r * (Beam.D - NonHelicalSections(g).D) + NonHelicalSections(g).D
-            Dim k As Single = (r * (-NonHelicalSections(g).tP + Beam.tP)) + NonHelicalSections(g).tP
+            Dim A0 As Single = r * (Beam.D - CountryLookup.NonHelicalSections(g).D) + CountryLookup.NonHelicalSections(g).D
+            Dim k As Single = (r * (-CountryLookup.NonHelicalSections(g).tP + Beam.tP)) + CountryLookup.NonHelicalSections(g).tP
 
             Areaconc = (Math.PI * (A0 ^ 2) / 4 - Math.PI * ((A0 - k * 2) ^ 2) / 4)
-            Dim Awc As Single = (r * (-NonHelicalSections(g).D + Depth)) + NonHelicalSections(g).D
+            Dim Awc As Single = (r * (-CountryLookup.NonHelicalSections(g).D + Depth)) + CountryLookup.NonHelicalSections(g).D
             If Not HasConcreteSection Then Awc = 0
             If (Awc >= A0) Then
-                Areaconc = Areaconc + Concrete(ConcreteId).E / Beam.E * (Math.PI * (Awc ^ 2) / 4 - Areaconc)
+                Areaconc = Areaconc + CountryLookup.Concrete(ConcreteId).E / Beam.E * (Math.PI * (Awc ^ 2) / 4 - Areaconc)
             ElseIf (Awc < A0) And (Awc > 0) Then
-                Areaconc = Areaconc + Concrete(ConcreteId).E / Beam.E * (Math.PI * (Awc ^ 2) / 4)
+                Areaconc = Areaconc + CountryLookup.Concrete(ConcreteId).E / Beam.E * (Math.PI * (Awc ^ 2) / 4)
             End If
 
             Return Areaconc
@@ -79,9 +79,9 @@ Partial Friend Class BeamElement
             Areaconc = Beam.A
             If HasConcreteSection Then
                 If (Depth >= Beam.D) Then
-                    Areaconc = Areaconc + Concrete(ConcreteId).E / Beam.E * (Math.PI * (Depth ^ 2) / 4 - Areaconc)
+                    Areaconc = Areaconc + CountryLookup.Concrete(ConcreteId).E / Beam.E * (Math.PI * (Depth ^ 2) / 4 - Areaconc)
                 ElseIf (Depth < Beam.D) And (Depth > 0) Then
-                    Areaconc = Areaconc + Concrete(ConcreteId).E / Beam.E * (Math.PI * (Depth ^ 2) / 4)
+                    Areaconc = Areaconc + CountryLookup.Concrete(ConcreteId).E / Beam.E * (Math.PI * (Depth ^ 2) / 4)
                 End If
 
             End If
@@ -94,11 +94,11 @@ Partial Friend Class BeamElement
         Dim Areaconc As Single
         Dim Awc As Single
         If RadialDisplacement Then
-            Dim A0 As Single = r * (Beam.D - NonHelicalSections(g).D) + NonHelicalSections(g).D
-            Dim k As Single = (r * (-NonHelicalSections(g).tP + Beam.tP)) + NonHelicalSections(g).tP
+            Dim A0 As Single = r * (Beam.D - CountryLookup.NonHelicalSections(g).D) + CountryLookup.NonHelicalSections(g).D
+            Dim k As Single = (r * (-CountryLookup.NonHelicalSections(g).tP + Beam.tP)) + CountryLookup.NonHelicalSections(g).tP
 
             Areaconc = (Math.PI * (A0 ^ 2) / 4 - Math.PI * ((A0 - k * 2) ^ 2) / 4)
-            Awc = (r * (-NonHelicalSections(g).D + Depth)) + NonHelicalSections(g).D ' è il diametro del cls
+            Awc = (r * (-CountryLookup.NonHelicalSections(g).D + Depth)) + CountryLookup.NonHelicalSections(g).D ' è il diametro del cls
 
 
             If bearing Then
@@ -227,7 +227,7 @@ Partial Friend Class BeamElement
 
     Public Overrides Function getD(Optional ByVal r As Single = 1, Optional ByVal g As Integer = 0, Optional ByVal RadialDisplacement As Boolean = False)
         If RadialDisplacement Then
-            Return Math.Max(CSng((r * (Beam.D - NonHelicalSections(g).D)) + NonHelicalSections(g).D), Depth)
+            Return Math.Max(CSng((r * (Beam.D - CountryLookup.NonHelicalSections(g).D)) + CountryLookup.NonHelicalSections(g).D), Depth)
 
         Else
             Dim dCalc As Single
@@ -250,7 +250,7 @@ Partial Friend Class BeamElement
     Public Overrides Function getOmega(Optional ByRef Ridotto As Object = False, Optional ByRef sect As Object = 0, Optional ByRef g As Object = 0)
 
         If (Beam.Type = BinaryResources.GetInt(0)) And Ridotto Then
-            Return 180 / Math.PI * Math.Atan((NonHelicalSections(sect).D - Beam.D) / BinaryResources.GetInt(3) / (GeneralInfo.z * g))
+            Return 180 / Math.PI * Math.Atan((CountryLookup.NonHelicalSections(sect).D - Beam.D) / BinaryResources.GetInt(3) / (MOD_3D_Project.GeneralInfo.z * g))
         Else
             Return 0
         End If

@@ -44,7 +44,7 @@ Module MOD_BearingCapacityFactors
                     Nq = Meyerhoff_Nq(PHIrad)
                     Nc = Meyerhoff_Nc(PHIrad)
                     Ng = Meyerhoff_Ng(PHIrad, Nq)
-                    kP1 = Rankine_Kp(PHIrad, True)
+                    kP1 = MODsoils.Rankine_Kp(PHIrad, True)
                     Sc = Meyerhoff_Sc(kP1, B1, L1)
                     Sq = Meyerhoff_Sq(PHIdeg, kP1, B1, L1)
                     Sg = Meyerhoff_Sg(PHIdeg, kP1, B1, L1)
@@ -57,7 +57,7 @@ Module MOD_BearingCapacityFactors
                     Nc = Hansen_Nc(PHIrad)
                     Ng = Hansen_Ng(PHIrad)
                     ' Hansen shares the Meyerhof shape and depth factors; only Ng differs.
-                    kP2 = Rankine_Kp(PHIrad, True)
+                    kP2 = MODsoils.Rankine_Kp(PHIrad, True)
                     Sc = Meyerhoff_Sc(kP2, B1, L1)
                     Sq = Meyerhoff_Sq(PHIdeg, kP2, B1, L1)
                     Sg = Meyerhoff_Sg(PHIdeg, kP2, B1, L1)

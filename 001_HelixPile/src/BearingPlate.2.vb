@@ -107,21 +107,21 @@ Partial Module SlopeStability2
             Return r
         End Function
         Public Overloads Sub FromString(ByRef s As String, ByRef CurrentIndex As Integer, ByRef D As String, ByRef versno As Double)
-            Name = GetTextToCharNew(s, CurrentIndex)
-            IsConcrete = CBool(GetTextToCharNew(s, CurrentIndex, D))
-            Thickness = CDbl(GetTextToCharNew(s, CurrentIndex, D))
-            Width = CDbl(GetTextToCharNew(s, CurrentIndex, D))
-            Btop = CDbl(GetTextToCharNew(s, CurrentIndex, D))
-            SteelMatIndex = CInt(GetTextToCharNew(s, CurrentIndex, D))
-            ConcMatIndex = CInt(GetTextToCharNew(s, CurrentIndex))
+            Name = UnitConversions.GetTextToCharNew(s, CurrentIndex)
+            IsConcrete = CBool(UnitConversions.GetTextToCharNew(s, CurrentIndex, D))
+            Thickness = CDbl(UnitConversions.GetTextToCharNew(s, CurrentIndex, D))
+            Width = CDbl(UnitConversions.GetTextToCharNew(s, CurrentIndex, D))
+            Btop = CDbl(UnitConversions.GetTextToCharNew(s, CurrentIndex, D))
+            SteelMatIndex = CInt(UnitConversions.GetTextToCharNew(s, CurrentIndex, D))
+            ConcMatIndex = CInt(UnitConversions.GetTextToCharNew(s, CurrentIndex))
             If versno >= BinaryResources.GetDouble(6) Then
-                HasOpening = CBool(GetTextToCharNew(s, CurrentIndex, D))
-                TAG = GetTextToCharNew(s, CurrentIndex)
+                HasOpening = CBool(UnitConversions.GetTextToCharNew(s, CurrentIndex, D))
+                TAG = UnitConversions.GetTextToCharNew(s, CurrentIndex)
             Else
                 TAG = LegacyProjectImporter.ProjectHelpers.GetBearingPlateTag(CountryLookup.Project3D.GetNextAvailableBearingPlateIndex())
             End If
             If versno >= BinaryResources.GetDouble(3253) Then
-                ShapeType = CInt(GetTextToCharNew(s, CurrentIndex))
+                ShapeType = CInt(UnitConversions.GetTextToCharNew(s, CurrentIndex))
             Else
                 ShapeType = BinaryResources.GetInt(1)
             End If

@@ -12,7 +12,7 @@ Partial Friend Module BoreholeChartHelpers
             c.Type = ColumnType.TESTS
             c.SubItemType.Add(ColumnType.TESTS_STRENGTH)
             c.HeaderDescription = "Su"
-            c.Units = GeneralInfo.GetUnitStrengthAbr
+            c.Units = MOD_3D_Project.GeneralInfo.GetUnitStrengthAbr
             c.HeaderIsVertical = False
             c.Width = HALF_INCH_WIDTH_TO_PIXEL
             c.HeaderHeight = ONE_MAIN_COLUMN_HEADER_HEIGHT
@@ -50,7 +50,7 @@ Partial Friend Module BoreholeChartHelpers
             c.Type = ColumnType.TESTS
             c.SubItemType.Add(ColumnType.TESTS_DRYDENSITY)
             c.HeaderDescription = "Dr. Dens."
-            c.Units = GeneralInfo.GetUnitVolAbr
+            c.Units = MOD_3D_Project.GeneralInfo.GetUnitVolAbr
             c.HeaderIsVertical = False
             c.Width = HALF_INCH_WIDTH_TO_PIXEL
             c.HeaderHeight = ONE_MAIN_COLUMN_HEADER_HEIGHT
@@ -288,7 +288,7 @@ Partial Friend Module BoreholeChartHelpers
 
         Public Sub WriteToXML(ByRef w As System.Xml.XmlWriter, ByRef ID As String, Optional OverRideStartElement As String = "")
             If Me.DepthInc < VARY_SMALL Then
-                If GeneralInfo.UnitSystem = UnitsSystem.US Then
+                If MOD_3D_Project.GeneralInfo.UnitSystem = UnitsSystem.US Then
                     Me.DepthInc = 0.5
                 Else
                     Me.DepthInc = 10

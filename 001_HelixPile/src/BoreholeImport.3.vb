@@ -68,7 +68,7 @@ Partial Module BoreholeImport
                 Dim CategoryText As String = Sec.Category.ToLower
                 Dim DrilledInType As Integer = 0
                 For k As Integer = 1 To BinaryResources.GetInt(19)
-                    If CategoryText.Contains(PileModel.GetDrilledInDescription(k).ToLower) Then
+                    If CategoryText.Contains(CodeTables.PileModel.GetDrilledInDescription(k).ToLower) Then
                         DrilledInType = k
                         Exit For
                     End If

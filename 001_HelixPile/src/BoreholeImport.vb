@@ -150,7 +150,7 @@ Partial Friend Module BoreholeImport
                 End If
                 UI.LoadTestRecords = Nothing
                 UI.SAP2000records = Nothing
-                NonHelicalSections.Clear()
+                CountryLookup.NonHelicalSections.Clear()
 
                 SetProjectInfoFromInfo(imortInfo, UI.GeneralInfo)
 
@@ -182,7 +182,7 @@ Partial Friend Module BoreholeImport
                 UI.SAP2000records = Nothing
                 UI.CptRecords = New List(Of CptAnalysis.CptSounding)
                 UI.SptRecords = New List(Of SptAnalysis.BoringRecord)
-                NonHelicalSections.Clear()
+                CountryLookup.NonHelicalSections.Clear()
 
                 SetProjectInfoFromInfo(imortInfo, UI.GeneralInfo)
 

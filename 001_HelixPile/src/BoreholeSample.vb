@@ -347,7 +347,7 @@ Module MOD_BoreholeSample
                 Dim s As String = """"
                 ' An inch mark is used when UnitSystem is 1 or less, and cm when it is above 1.
                 ' The limit is appended to the last count kept, so it may end up on N1, N2 or N3.
-                If Project3D.GeneralInfo.UnitSystem > 1 Then s = "cm"
+                If MOD_3D_Project.Project3D.GeneralInfo.UnitSystem > 1 Then s = "cm"
                 vv(vv.Count - 1) = vv(vv.Count - 1) & "/" & LimitDistanceSPT & s
             End If
             ' vv always holds at least N1 at this point, because a negative N1 returned earlier.

@@ -27,21 +27,21 @@ Partial Friend Module BuildingModel
                     Case "MAT"
                         ReadStructuralMaterialXML(Material, xmlSingleNode)
                     Case "Pt"
-                        ReadDoubleArrayFromXML(xmlSingleNode, TopPoints)
+                        XmlStore.ReadDoubleArrayFromXML(xmlSingleNode, TopPoints)
                     Case "Pb"
-                        ReadDoubleArrayFromXML(xmlSingleNode, BottomPoints)
+                        XmlStore.ReadDoubleArrayFromXML(xmlSingleNode, BottomPoints)
                     Case "SEC"
                         Building.ReadSectionToXML(xmlSingleNode, Me.SEC)
                     Case "W"
                         Weight = xmlSingleNode.InnerText
                     Case "IsActive"
-                        ReadBooleanArrayFromXML(xmlSingleNode, IsActive)
+                        XmlStore.ReadBooleanArrayFromXML(xmlSingleNode, IsActive)
                     Case "MyColor"
                         MyColor = Color.FromArgb(xmlSingleNode.InnerText)
                     Case "IsSupportedOnCol"
-                        ReadBooleanArrayFromXML(xmlSingleNode, IsSupportedOnCol)
+                        XmlStore.ReadBooleanArrayFromXML(xmlSingleNode, IsSupportedOnCol)
                     Case "IsSupportingCol"
-                        ReadBooleanArrayFromXML(xmlSingleNode, IsSupportingCol)
+                        XmlStore.ReadBooleanArrayFromXML(xmlSingleNode, IsSupportingCol)
 
                     Case "Bot_ColIndexI"
                         Bot_ColIndexI = xmlSingleNode.InnerText
@@ -56,7 +56,7 @@ Partial Friend Module BuildingModel
                     Case "Top_ColIndexK"
                         Top_ColIndexK = xmlSingleNode.InnerText
                     Case "IsSupportedOnFooting"
-                        ReadBooleanArrayFromXML(xmlSingleNode, IsSupportedOnFooting)
+                        XmlStore.ReadBooleanArrayFromXML(xmlSingleNode, IsSupportedOnFooting)
                 End Select
             Next
         End Sub

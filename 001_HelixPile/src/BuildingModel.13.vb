@@ -18,7 +18,7 @@ Partial Module BuildingModel
             wn.WriteAttributeString("ID", ID)
 
             'Active
-            WriteBooleanArrayToXM(wn, "IsActive", IsActive, "N")
+            XmlStore.WriteBooleanArrayToXM(wn, "IsActive", IsActive, "N")
 
             'Section Type
             Building.WriteSectionToXML(wn, "SEC", SEC, "SecType")
@@ -34,23 +34,23 @@ Partial Module BuildingModel
             wn.WriteElementString("Y2", EndY)
             wn.WriteElementString("Z2", EndZ)
 
-            WriteDoubleArrayToXM(wn, "R1z", StartRestraints, "N")
-            WriteDoubleArrayToXM(wn, "R2z", EndRestraints, "N")
+            XmlStore.WriteDoubleArrayToXM(wn, "R1z", StartRestraints, "N")
+            XmlStore.WriteDoubleArrayToXM(wn, "R2z", EndRestraints, "N")
 
             wn.WriteElementString("W", Weight)
             wn.WriteElementString("Level_N", Level_N)
 
-            WriteBoolean2ArrayToXML(wn, "SupportsItems", SupportsItems, "N")
+            XmlStore.WriteBoolean2ArrayToXML(wn, "SupportsItems", SupportsItems, "N")
 
-            WriteIntegerArrayToXML(wn, "SupType", SupType, "N")
+            XmlStore.WriteIntegerArrayToXML(wn, "SupType", SupType, "N")
 
-            WriteInteger2ArrayToXML(wn, "SupFL_I", SupportFlagsI, "N")
-            WriteInteger2ArrayToXML(wn, "SupFL_J", SupportFlagsJ, "N")
-            WriteInteger2ArrayToXML(wn, "SupFL_K", SupportFlagsK, "N")
+            XmlStore.WriteInteger2ArrayToXML(wn, "SupFL_I", SupportFlagsI, "N")
+            XmlStore.WriteInteger2ArrayToXML(wn, "SupFL_J", SupportFlagsJ, "N")
+            XmlStore.WriteInteger2ArrayToXML(wn, "SupFL_K", SupportFlagsK, "N")
 
-            WriteInteger2ArrayToXML(wn, "SupIndex", SupIndex, "N")
+            XmlStore.WriteInteger2ArrayToXML(wn, "SupIndex", SupIndex, "N")
 
-            WriteBooleanArrayToXM(wn, "IsSupportedOnCol", IsSupportedOnCol, "N")
+            XmlStore.WriteBooleanArrayToXM(wn, "IsSupportedOnCol", IsSupportedOnCol, "N")
 
             wn.WriteElementString("Sup_ColIndex1I", Sup_ColIndex1I)
             wn.WriteElementString("Sup_ColIndex1J", Sup_ColIndex1J)
@@ -72,7 +72,7 @@ Partial Module BuildingModel
             For Each myItem In node.ChildNodes
                 Select Case myItem.LocalName
                     Case "IsActive"
-                        Call ReadBooleanArrayFromXML(myItem, IsActive)
+                        Call XmlStore.ReadBooleanArrayFromXML(myItem, IsActive)
                     Case "SEC"
                         Call Building.ReadSectionToXML(myItem, SEC)
                     Case "MAT"
@@ -90,34 +90,34 @@ Partial Module BuildingModel
                     Case "Z2"
                         EndZ = myItem.InnerText
                     Case "R1z"
-                        ReadDoubleArrayFromXML(myItem, StartRestraints)
+                        XmlStore.ReadDoubleArrayFromXML(myItem, StartRestraints)
                     Case "R2z"
-                        ReadDoubleArrayFromXML(myItem, EndRestraints)
+                        XmlStore.ReadDoubleArrayFromXML(myItem, EndRestraints)
                     Case "W"
                         Weight = myItem.InnerText
                     Case "Level_N"
                         Level_N = myItem.InnerText
 
                     Case "SupportsItems"
-                        ReadBoolean2ArrayXML(myItem.ChildNodes, SupportsItems)
+                        XmlStore.ReadBoolean2ArrayXML(myItem.ChildNodes, SupportsItems)
 
                     Case "SupType"
-                        ReadIntegerArrayFromXML(myItem, SupType)
+                        XmlStore.ReadIntegerArrayFromXML(myItem, SupType)
 
                     Case "SupFL_I"
-                        ReadInteger2ArrayXML(myItem.ChildNodes, SupportFlagsI)
+                        XmlStore.ReadInteger2ArrayXML(myItem.ChildNodes, SupportFlagsI)
 
                     Case "SupFL_J"
-                        ReadInteger2ArrayXML(myItem.ChildNodes, SupportFlagsJ)
+                        XmlStore.ReadInteger2ArrayXML(myItem.ChildNodes, SupportFlagsJ)
 
                     Case "SupFL_K"
-                        ReadInteger2ArrayXML(myItem.ChildNodes, SupportFlagsK)
+                        XmlStore.ReadInteger2ArrayXML(myItem.ChildNodes, SupportFlagsK)
 
                     Case "SupIndex"
-                        ReadInteger2ArrayXML(myItem.ChildNodes, SupIndex)
+                        XmlStore.ReadInteger2ArrayXML(myItem.ChildNodes, SupIndex)
 
                     Case "IsSupportedOnCol"
-                        ReadBooleanArrayFromXML(myItem, IsSupportedOnCol)
+                        XmlStore.ReadBooleanArrayFromXML(myItem, IsSupportedOnCol)
 
                     Case "Sup_ColIndex1I"
                         Sup_ColIndex1I = myItem.InnerText

@@ -245,7 +245,7 @@ Module CapacityModule
                     Dim ng As Integer = d.GetDSindex(PROJ.WallPerimeters(npv))
 
                     Dim use_single_w_sec As Boolean = d.Items.useSingleSection
-                    Dim AP_WS As WallSegmentDx = d.GetSegmentDx(Project3D)
+                    Dim AP_WS As WallSegmentDx = d.GetSegmentDx(CountryLookup.Project3D)
                     If AP_WS IsNot Nothing Then
                         use_single_w_sec = AP_WS.useSingleSection
                         d.Items.useSingleSection = use_single_w_sec
@@ -256,8 +256,8 @@ Module CapacityModule
 
                         Dim wsectionind As Integer = d.WallIndex
 
-                        Dim Lm As Double = d.ReturnBaseWallLength(PROJ.WallPerimeters(npv), Project3D.DesignSections)
-                        Dim LMEND As Double = d.ReturnBaseWallLengthEND(PROJ.WallPerimeters(npv), Project3D.DesignSections)
+                        Dim Lm As Double = d.ReturnBaseWallLength(PROJ.WallPerimeters(npv), CountryLookup.Project3D.DesignSections)
+                        Dim LMEND As Double = d.ReturnBaseWallLengthEND(PROJ.WallPerimeters(npv), CountryLookup.Project3D.DesignSections)
 
                         Dim WallSectionIndex As Integer = d.ReturnWallSegmentWallSectionIndex(p, PROJ.DesignSections)
 

@@ -52,15 +52,15 @@ Friend Class CircularConcreteSection
     Sub New(ByVal sectionName)
         Name = sectionName
         ConcreteId = 0
-        nameLong = Rebars(3).Name
-        nameTrans = Rebars(1).Name
+        nameLong = MOD_Concrete.Rebars(3).Name
+        nameTrans = MOD_Concrete.Rebars(1).Name
         SteelRebarId = 0
         Diameter = BinaryResources.GetDouble(87)
         Height = BinaryResources.GetDouble(60)
         Nlong = BinaryResources.GetFloat(14)
-        Along = Rebars(3).Ast
+        Along = MOD_Concrete.Rebars(3).Ast
         Nbundle = 1
-        Atrans = Rebars(1).Ast
+        Atrans = MOD_Concrete.Rebars(1).Ast
         Strans = BinaryResources.GetFloat(14)
         ShearSpace = Height * 2
         ShearSpaceSecondary = ShearSpace
@@ -73,19 +73,19 @@ Friend Class CircularConcreteSection
         'fix any under/overbound indexes
         SteelRebarId = Math.Max(SteelRebarId, 0)
         ConcreteId = Math.Max(ConcreteId, 0)
-        SteelRebarId = Math.Min(SteelRebarId, Project3D.RebarSteel.GetUpperBound(0))
-        ConcreteId = Math.Min(ConcreteId, Project3D.Concrete.GetUpperBound(0))
+        SteelRebarId = Math.Min(SteelRebarId, CountryLookup.Project3D.RebarSteel.GetUpperBound(0))
+        ConcreteId = Math.Min(ConcreteId, CountryLookup.Project3D.Concrete.GetUpperBound(0))
 
     End Function
     Public Overrides Function getE()
         'fix any under/overbound indexes
         ConcreteId = Math.Max(ConcreteId, 0)
-        Return Concrete(ConcreteId).E
+        Return CountryLookup.Concrete(ConcreteId).E
     End Function
     Public Overrides Function getI(Optional factor As Single = 1, Optional index As Integer = 0, Optional flag As Boolean = False)
         Ieq = PI * (Diameter ^ 4) / 64
         If hasSteelBeams = True Then
-            Dim Ec As Single = Project3D.Concrete(ConcreteId).E
+            Dim Ec As Single = CountryLookup.Project3D.Concrete(ConcreteId).E
             For i = 1 To PositionedBeams.Count
                 Dim ES As Single = PositionedBeams(i - 1).SteelSection.E
                 Dim Ixx As Single = PositionedBeams(i - 1).SteelSection.Ixx
@@ -101,7 +101,7 @@ Friend Class CircularConcreteSection
     Public Overrides Function getA(Optional flag1 As Boolean = False, Optional factor As Single = 1, Optional index As Integer = 0, Optional flag2 As Boolean = False)
         Aeq = PI * (Diameter ^ 2) / 4
         If hasSteelBeams Then
-            Dim Ec As Single = Concrete(ConcreteId).E
+            Dim Ec As Single = CountryLookup.Concrete(ConcreteId).E
             For i = 1 To PositionedBeams.Count
                 If Not PositionedBeams(i - 1).IsInterior Then
                     Dim ES As Single = PositionedBeams(i - 1).SteelSection.E
@@ -113,19 +113,19 @@ Friend Class CircularConcreteSection
         Return Aeq
     End Function
     Public Function getMass()
-        Dim M As Double = PI * (Diameter ^ 2) / 4 * Concrete(ConcreteId).g
+        Dim M As Double = PI * (Diameter ^ 2) / 4 * CountryLookup.Concrete(ConcreteId).g
         If hasSteelBeams Then
             For i = 1 To PositionedBeams.Count
-                M += Steel(0).g * PositionedBeams(i - 1).SteelSection.A
+                M += CountryLookup.Steel(0).g * PositionedBeams(i - 1).SteelSection.A
             Next
         End If
-        Return M / (Project3D.DesignSections(0).Water.g * Project3D.DesignSections(0).ProjectInfo.v)
+        Return M / (MOD_3D_Project.Project3D.DesignSections(0).Water.g * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.v)
 
     End Function
     Public Overrides Function getAbearing(Optional flag1 As Boolean = False, Optional factor As Single = 1, Optional index As Integer = 0, Optional flag2 As Boolean = False)
         Aeq = PI * (Diameter ^ 2) / 4
         If hasSteelBeams Then
-            Dim Ec As Single = Concrete(ConcreteId).E
+            Dim Ec As Single = CountryLookup.Concrete(ConcreteId).E
             For i = 1 To PositionedBeams.Count
                 If Not PositionedBeams(i - 1).IsInterior Then
                     Aeq += PositionedBeams(i - 1).SteelSection.A
@@ -235,7 +235,7 @@ Friend Class CircularConcreteSection
     End Sub
     Public Overrides Sub DrawSide(ByRef canvas As PictureBox, ByRef g As Graphics, ByRef BufferG As BufferedGraphics, Scale As Single, x As Single, y As Single, L As Single, beta As Single, wi As Single, Optional isObject As Boolean = False, Optional colortype As Integer = 0)
         GraphicsCircularSide.define(canvas, canvas.BackColor, True, BufferG)
-        GraphicsCircularSide.inputDrawdata(Diameter * GeneralInfo.x, Scale, x, wi, y, L, beta)
+        GraphicsCircularSide.inputDrawdata(Diameter * MOD_3D_Project.GeneralInfo.x, Scale, x, wi, y, L, beta)
         GraphicsCircularSide.Draw()
     End Sub
 
@@ -251,7 +251,7 @@ Friend Class CircularConcreteSection
         x.WriteStartElement("Circle")
         x.WriteAttributeString("ID", ID)
         x.WriteElementString("SectionType", SectionType)
-        x.WriteElementString("UnitSystem", Project3D.GeneralInfo.UnitSystem)
+        x.WriteElementString("UnitSystem", CountryLookup.Project3D.GeneralInfo.UnitSystem)
         x.WriteElementString("Name", Name)
         x.WriteElementString("D", Diameter)
         x.WriteElementString("hc", Height)
@@ -409,8 +409,8 @@ Friend Class CircularConcreteSection
         Along = barArea
         Nlong = barCount
         nameLong = barName
-        Atrans = Rebars(0).Ast
-        nameTrans = Rebars(0).Name
+        Atrans = MOD_Concrete.Rebars(0).Ast
+        nameTrans = MOD_Concrete.Rebars(0).Name
         ConcreteId = concreteIndex
         SteelRebarId = steelIndex
         If barCount = 1 Then
@@ -436,18 +436,18 @@ Friend Class CircularConcreteSection
     Public Sub ParametrizationConcreteDetailedSection(ByVal Counter)
         DetailedSection = New SectionAnalysis.SectionState
         Dim PHI As Double = CodeSettings.CodeSetting.Return_PHI_MAT(True, True)
-        SectionConcreteSection.SetFcFy(Project3D.Concrete, Project3D.RebarSteel)
+        SectionConcreteSection.SetFcFy(CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel)
         SectionConcreteSection.Pass_Fcd_Fyd(SlabDesign.MaterialCodes(Counter))
         'Particularization of the Detail Section (Strong Axis)
-        DetailedSection.SetFromConcreteSection(SectionConcreteSection, 0, True, True, True, 0, True, 2, Project3D.Concrete, Project3D.RebarSteel, Project3D.GeneralInfo, Project3D)
-        DetailedSection.GenerateEnvelope(Project3D.RebarSteel, Project3D.Concrete, SectionConcreteSection, SlabDesign.MaterialCodes(Counter), PHI, Project3D.GeneralInfo, False, False, 0)
+        DetailedSection.SetFromConcreteSection(SectionConcreteSection, 0, True, True, True, 0, True, 2, CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D)
+        DetailedSection.GenerateEnvelope(CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.Concrete, SectionConcreteSection, SlabDesign.MaterialCodes(Counter), PHI, CountryLookup.Project3D.GeneralInfo, False, False, 0)
         ' Particularization of the Detail Section (Weak Axis)
         SectionConcreteSectionYY = New SectionModule.ConcreteSection(1)
         SectionConcreteSection.Copy(SectionConcreteSectionYY)
-        SectionConcreteSectionYY.SetFcFy(Project3D.Concrete, Project3D.RebarSteel)
+        SectionConcreteSectionYY.SetFcFy(CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel)
         SectionConcreteSectionYY.Pass_Fcd_Fyd(SlabDesign.MaterialCodes(Counter))
         DetailedSectionYY = New SectionAnalysis.SectionState
-        DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, BinaryResources.GetDouble(12), True, True, True, 0, True, 2, Project3D.Concrete, Project3D.RebarSteel, Project3D.GeneralInfo, Project3D)
+        DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, BinaryResources.GetDouble(12), True, True, True, 0, True, 2, CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D)
         Dim check As Boolean = False
         If SectionConcreteSection.SteelBeams.Count > 0 AndAlso SectionConcreteSection.HasSteelBeams Then
 
@@ -462,7 +462,7 @@ Friend Class CircularConcreteSection
             GeometryHelpers.Array_Copy(DetailedSection.Strains, DetailedSectionYY.Strains)
             GeometryHelpers.Array_Copy(DetailedSection.Capacities, DetailedSectionYY.Capacities)
         Else
-            DetailedSectionYY.GenerateEnvelope(Project3D.RebarSteel, Project3D.Concrete, SectionConcreteSectionYY, SlabDesign.MaterialCodes(Counter), PHI, Project3D.GeneralInfo, False, True, BinaryResources.GetDouble(12))
+            DetailedSectionYY.GenerateEnvelope(CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.Concrete, SectionConcreteSectionYY, SlabDesign.MaterialCodes(Counter), PHI, CountryLookup.Project3D.GeneralInfo, False, True, BinaryResources.GetDouble(12))
         End If
     End Sub
     Public Function GetChecks(loads, factor)
@@ -477,10 +477,10 @@ Friend Class CircularConcreteSection
     End Function
     ' Get the user defined input concrete section
     Public Function getConcreteSection()
-        SectionConcreteSection.SetFcFy(Project3D.Concrete, Project3D.RebarSteel)
+        SectionConcreteSection.SetFcFy(CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel)
         SectionConcreteSection.Height = Diameter
         SectionConcreteSection.RStop(0).CentreCoord = Height
-        If Project3D.GeneralInfo.UnitSystem = 6 Then
+        If CountryLookup.Project3D.GeneralInfo.UnitSystem = 6 Then
             SectionConcreteSection.Height = Math.Round(SectionConcreteSection.Height, 6)
         End If
         Return SectionConcreteSection
@@ -530,7 +530,7 @@ Friend Class CircularConcreteSection
         ElseIf mode = 2 Then
             Return "CL1633" ' Detailed Section
         ElseIf mode = 3 Then
-            Dim summary As String = "D: " & Diameter & GeneralInfo.d
+            Dim summary As String = "D: " & Diameter & MOD_3D_Project.GeneralInfo.d
             If SectionConcreteSection IsNot Nothing Then
                 Dim PercentageLong As Double = SectionConcreteSection.ReturnReinforcementPercent
                 If PercentageLong > 0 Then
@@ -557,7 +557,7 @@ Friend Class CircularConcreteSection
             summary(0, 1) = "NO EMBEDDED BEAM"
         End If
         summary(1, 0) = "Concrete"
-        summary(1, 1) = "D: " & Diameter & GeneralInfo.d
+        summary(1, 1) = "D: " & Diameter & MOD_3D_Project.GeneralInfo.d
         If SectionConcreteSection IsNot Nothing Then
             Dim PercentageLong As Double = SectionConcreteSection.ReturnReinforcementPercent
             If PercentageLong > 0 Then
@@ -596,7 +596,7 @@ Friend Class CircularConcreteSection
     End Function
     Public Function SectionVertices(ByVal x, y, z, Xr, Yr, Zr)
         Dim vertices(BinaryResources.GetInt(33) - 1) As Single
-        Dim R As Double = Diameter * GeneralInfo.x
+        Dim R As Double = Diameter * MOD_3D_Project.GeneralInfo.x
         For i = 1 To BinaryResources.GetInt(77)
             vertices(3 * (i - 1)) = x + (R / 2) * Cos(i / BinaryResources.GetDouble(135) * 2 * PI)
             vertices(3 * (i - 1) + 1) = y + (R / 2) * Sin(i / BinaryResources.GetDouble(135) * 2 * PI)
@@ -665,7 +665,7 @@ Friend Class CircularConcreteSection
     End Function
     Public Function SectionWireVertices(ByVal x, y, z, Xr, Yr, Zr, Scale)
         Dim vertices(BinaryResources.GetInt(33) - 1) As Single
-        Dim R As Double = Diameter * GeneralInfo.x + Scale / 2
+        Dim R As Double = Diameter * MOD_3D_Project.GeneralInfo.x + Scale / 2
         For i = 1 To BinaryResources.GetInt(77)
             vertices(3 * (i - 1)) = x + (R / 2) * Cos(i / BinaryResources.GetDouble(135) * 2 * PI)
             vertices(3 * (i - 1) + 1) = y + (R / 2) * Sin(i / BinaryResources.GetDouble(135) * 2 * PI)
@@ -754,15 +754,15 @@ Friend Class CircularConcreteSection
 
     Public Sub GenerateSection(ByRef sectionId As Integer, ByRef materialId As Integer)
 
-        Dim iMomFact As Double = (GeneralInfo.x) ^ 4
-        Dim iAreaFact As Double = (GeneralInfo.x) ^ 2
-        Dim iLengthFact As Double = GeneralInfo.x
+        Dim iMomFact As Double = (MOD_3D_Project.GeneralInfo.x) ^ 4
+        Dim iAreaFact As Double = (MOD_3D_Project.GeneralInfo.x) ^ 2
+        Dim iLengthFact As Double = MOD_3D_Project.GeneralInfo.x
 
         Dim Fact As Double
-        If GeneralInfo.UnitSystem = 1 Then
-            Fact = 1 / (GeneralInfo.x) ^ 2
+        If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Then
+            Fact = 1 / (MOD_3D_Project.GeneralInfo.x) ^ 2
         Else
-            Fact = GeneralInfo.s
+            Fact = MOD_3D_Project.GeneralInfo.s
         End If
         Dim FactFc As Double = Fact
 
@@ -771,21 +771,21 @@ Friend Class CircularConcreteSection
 
         Dim concreteOuter As New concPopovic
         concreteOuter.id = materialId
-        concreteOuter.inputconcrete(Concrete(ConcreteId).Fc * FactFc, BinaryResources.GetDouble(679), Concrete(ConcreteId).E * Fact)
+        concreteOuter.inputconcrete(CountryLookup.Concrete(ConcreteId).Fc * FactFc, BinaryResources.GetDouble(679), CountryLookup.Concrete(ConcreteId).E * Fact)
         concreteOuter.printmaterial(concreteOuter.id)
 
         Dim concreteInner As New concPopovic
         concreteInner.id = materialId + 1
-        concreteInner.inputconcrete(Concrete(ConcreteId).Fc * FactFc, BinaryResources.GetDouble(679), Concrete(ConcreteId).E * Fact)
+        concreteInner.inputconcrete(CountryLookup.Concrete(ConcreteId).Fc * FactFc, BinaryResources.GetDouble(679), CountryLookup.Concrete(ConcreteId).E * Fact)
         concreteInner.printmaterial(concreteInner.id)
 
         Dim steel As New steel01
         steel.id = materialId + 2
-        steel.inputsteel(RebarSteel(SteelRebarId).Fc * FactFc, RebarSteel(SteelRebarId).E * Fact)
+        steel.inputsteel(CountryLookup.RebarSteel(SteelRebarId).Fc * FactFc, CountryLookup.RebarSteel(SteelRebarId).E * Fact)
         steel.printmaterial(steel.id)
 
         Dim circularSection As New concreteCirc
-        circularSection.inputConcreteCircular(concreteOuter.id, concreteInner.id, steel.id, Diameter * iLengthFact, Height * iLengthFact, nBarsSS, AlongSS * iAreaFact, Concrete(ConcreteId).E * Fact)
+        circularSection.inputConcreteCircular(concreteOuter.id, concreteInner.id, steel.id, Diameter * iLengthFact, Height * iLengthFact, nBarsSS, AlongSS * iAreaFact, CountryLookup.Concrete(ConcreteId).E * Fact)
 
         If hasSteelBeams Then
 
@@ -809,7 +809,7 @@ Friend Class CircularConcreteSection
 
         End If
         Dim GJ As Double
-        GJ += Concrete(ConcreteId).E * Fact / BinaryResources.GetDouble(52) * (PI * Diameter ^ 4 / 64)
+        GJ += CountryLookup.Concrete(ConcreteId).E * Fact / BinaryResources.GetDouble(52) * (PI * Diameter ^ 4 / 64)
 
         circularSection.PrintSection(sectionId, GJ)
         OpenseesSectionid = sectionId

@@ -60,10 +60,10 @@ Partial Module CodeTables
             Dim IntersectionPoint As Point
             If Math.Round(Math.Cos(Me.Angle * Math.PI / 180), 2) = 0 Then
                 IntersectionPoint.X = Me.CoordX
-                IntersectionPoint.Y = Y_SurfaceGeneral(NumS, IntersectionPoint.X, bz)
+                IntersectionPoint.Y = SurfaceCalculations.Y_SurfaceGeneral(NumS, IntersectionPoint.X, bz)
             Else
                 Dim M_Pile As Double = Math.Tan(Me.Angle * Math.PI / 180)
-                Find_Line_StageIntersection(True, Me.CoordX, Me.CoordZ, M_Pile, bz.Stages(NumS), IntersectionPoint.X, IntersectionPoint.Y)
+                StageArrayUtils.Find_Line_StageIntersection(True, Me.CoordX, Me.CoordZ, M_Pile, bz.Stages(NumS), IntersectionPoint.X, IntersectionPoint.Y)
             End If
             Return IntersectionPoint
         End Function

@@ -77,14 +77,14 @@ Partial Module CodeTables
         Public Function GetPileDescriptionTable()
             Dim aa(3 * Sections.Count - 1, 1) As String
             For i As Integer = 1 To Sections.Count
-                Dim base As Object = NonHelicalSections(Sections(i - 1).NonHelicalIndex).GetLengthFeet()
-                aa(3 * (i - 1), 0) = Sections(i - 1).LowerBound & GeneralInfo.Panel & " to " & Sections(i - 1).UpperBound & GeneralInfo.Panel & "=" & base(0, 0)
+                Dim base As Object = CountryLookup.NonHelicalSections(Sections(i - 1).NonHelicalIndex).GetLengthFeet()
+                aa(3 * (i - 1), 0) = Sections(i - 1).LowerBound & CountryLookup.GeneralInfo.Panel & " to " & Sections(i - 1).UpperBound & CountryLookup.GeneralInfo.Panel & "=" & base(0, 0)
                 aa(3 * (i - 1), 1) = base(0, 1)
 
-                aa(3 * (i - 1) + 1, 0) = Sections(i - 1).LowerBound & GeneralInfo.Panel & " to " & Sections(i - 1).UpperBound & GeneralInfo.Panel & "=" & base(1, 0)
+                aa(3 * (i - 1) + 1, 0) = Sections(i - 1).LowerBound & CountryLookup.GeneralInfo.Panel & " to " & Sections(i - 1).UpperBound & CountryLookup.GeneralInfo.Panel & "=" & base(1, 0)
                 aa(3 * (i - 1) + 1, 1) = base(1, 1)
 
-                aa(3 * (i - 1) + 2, 0) = Sections(i - 1).LowerBound & GeneralInfo.Panel & " to " & Sections(i - 1).UpperBound & GeneralInfo.Panel & "=" & base(2, 0)
+                aa(3 * (i - 1) + 2, 0) = Sections(i - 1).LowerBound & CountryLookup.GeneralInfo.Panel & " to " & Sections(i - 1).UpperBound & CountryLookup.GeneralInfo.Panel & "=" & base(2, 0)
                 aa(3 * (i - 1) + 2, 1) = base(2, 1)
 
             Next
@@ -97,18 +97,18 @@ Partial Module CodeTables
             Dim hl As Double
             Dim GoodIndex As Integer
             If IsHelical() Then
-                hl = StressPointDistanceFromStart(sn, sp)
+                hl = PileAnalysisModule4.StressPointDistanceFromStart(sn, sp)
                 For j As Integer = 1 To Sections.Count
                     If Sections(j - 1).isWithIn(hl) Then
                         GoodIndex = j - 1
                         Exit For
                     End If
                 Next
-                If NonHelicalSections(Sections(GoodIndex).NonHelicalIndex).SectionType = 3 Then
-                    Return NonHelicalSections(Sections(GoodIndex).NonHelicalIndex).Dx0
+                If CountryLookup.NonHelicalSections(Sections(GoodIndex).NonHelicalIndex).SectionType = 3 Then
+                    Return CountryLookup.NonHelicalSections(Sections(GoodIndex).NonHelicalIndex).Dx0
                 Else
 
-                    Return NonHelicalSections(Sections(GoodIndex).NonHelicalIndex).Dp
+                    Return CountryLookup.NonHelicalSections(Sections(GoodIndex).NonHelicalIndex).Dp
 
                 End If
 
@@ -235,7 +235,7 @@ Partial Module CodeTables
                 Case DefaultIndex
                     Return NonHelicalSections(Sections(sn).NonHelicalIndex).Dp * GeneralInfo.Span
                 Case GeneralTypeBelled
-                    Return Project3D.StoneColumnSections(Sections(sn).NonHelicalIndex).D
+                    Return MOD_3D_Project.Project3D.StoneColumnSections(Sections(sn).NonHelicalIndex).D
             End Select
         End Function
 
@@ -243,26 +243,26 @@ Partial Module CodeTables
         Public Function GetBearingDiameterBasic(ByRef sn As Integer, ByRef oGeneralInfo As ProjectInfoHelper.ProjectInfo2) As Double
             Select Case GeneralType
                 Case DefaultSectionCode
-                    Dim ddf As Double = HelicalAnchors(Index).PipeDiameter
-                    If HelicalAnchors(Index).HasExternalPipe Then
-                        ddf = HelicalAnchors(Index).ExternalPipe.OuterDiameter
+                    Dim ddf As Double = CountryLookup.HelicalAnchors(Index).PipeDiameter
+                    If CountryLookup.HelicalAnchors(Index).HasExternalPipe Then
+                        ddf = CountryLookup.HelicalAnchors(Index).ExternalPipe.OuterDiameter
                     End If
-                    If HelicalAnchors(Index).HasExternalRC Then
-                        ddf = HelicalAnchors(Index).ConcreteSection.Height
+                    If CountryLookup.HelicalAnchors(Index).HasExternalRC Then
+                        ddf = CountryLookup.HelicalAnchors(Index).ConcreteSection.Height
                     End If
-                    If HelicalAnchors(Index).Helices IsNot Nothing Then
-                        For i As Integer = 0 To HelicalAnchors(Index).Helices.GetUpperBound(0)
-                            ddf = Math.Max(ddf, HelicalAnchors(Index).Helices(i).HelixDiameter)
+                    If CountryLookup.HelicalAnchors(Index).Helices IsNot Nothing Then
+                        For i As Integer = 0 To CountryLookup.HelicalAnchors(Index).Helices.GetUpperBound(0)
+                            ddf = Math.Max(ddf, CountryLookup.HelicalAnchors(Index).Helices(i).HelixDiameter)
                         Next
                     End If
 
                     Return ddf * oGeneralInfo.Span
                 Case DefaultIndex
-                    Dim ddf As Double = NonHelicalSections(Sections(sn).NonHelicalIndex).Dp * oGeneralInfo.Span
+                    Dim ddf As Double = CountryLookup.NonHelicalSections(Sections(sn).NonHelicalIndex).Dp * oGeneralInfo.Span
                     If UseBelledCaisson Then ddf = Math.Max(ddf, BelledDiam)
                     Return ddf
                 Case GeneralTypeBelled
-                    Return Project3D.StoneColumnSections(Sections(sn).NonHelicalIndex).D
+                    Return MOD_3D_Project.Project3D.StoneColumnSections(Sections(sn).NonHelicalIndex).D
             End Select
         End Function
 
@@ -309,7 +309,7 @@ Partial Module CodeTables
                             rcap = Pcc.ConcreteSection.Area
                         End If
                         Dim ds As Double = Pcc.ConcreteSection.ReturnTotalLongBarArea()
-                        Dim df As Double = rcap * Concrete(Pcc.ConcreteSection.ConcMatIndex).E + ds * RebarSteel(Pcc.ConcreteSection.RebarMatIndex).E
+                        Dim df As Double = rcap * CountryLookup.Concrete(Pcc.ConcreteSection.ConcMatIndex).E + ds * CountryLookup.RebarSteel(Pcc.ConcreteSection.RebarMatIndex).E
                         df = df / Pcc.ElasticModulus
                         ep = ep + df
                         If ReduceShaftAPEF Then ep = ep * Math.Max(Anchor.Settlement_Aeffect / Pile_Aeffect_ZFR, Aeffect_Minim_FactorOfSafety)
@@ -359,11 +359,11 @@ Partial Module CodeTables
             Kaxial_Shaft = (((ep * Pcc.ElasticModulus) * u.Ratio) / (Ltot * u.Scale))
         End Function
         Public Function Kaxial_ShaftNH(ByRef sn As Integer, ByRef Ltot As Double, ByVal pileIndolder As Integer, ByRef Anchor As PileAnalysisModule3.PileAnalysisSettings, ByRef u As ProjectInfoHelper.ProjectInfo2, ByRef adjforDL As Boolean, ByRef ReduceShaftAPEF As Boolean, ByRef DistanceFromPileTop As Double) As Double
-            Kaxial_ShaftNH = NonHelicalSections(pileIndolder).GetAp(False)
+            Kaxial_ShaftNH = CountryLookup.NonHelicalSections(pileIndolder).GetAp(False)
             If Ltot <= Zero Then
                 Kaxial_ShaftNH = Zero
             Else
-                Kaxial_ShaftNH = ((Kaxial_ShaftNH * NonHelicalSections(pileIndolder).E) * u.Ratio) / (Ltot * u.Scale)
+                Kaxial_ShaftNH = ((Kaxial_ShaftNH * CountryLookup.NonHelicalSections(pileIndolder).E) * u.Ratio) / (Ltot * u.Scale)
             End If
         End Function
         Public Function Kaxial_NH(ByRef NHsp As Object, ByRef dsn As CountryLookup.ProjectModel, ByRef Ltot As Double, ByRef GeneralInfo As ProjectInfoHelper.ProjectInfo2, ByRef pileIndolder As Integer, Optional ByVal isCapacity As Boolean = False, Optional ByVal FireLoad As Single = 1) As Double

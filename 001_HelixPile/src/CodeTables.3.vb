@@ -35,7 +35,7 @@ Partial Module CodeTables
                             F = SI.ForceFactorC
                     End Select
             End Select
-            Return interpolatedColor(F)
+            Return UnitConversions.interpolatedColor(F)
         Catch ex As Exception
         End Try
     End Function
@@ -346,19 +346,19 @@ Partial Module CodeTables
         End Function
 
         Public Overloads Function FromString(ByRef s As String, ByRef c As Int32, ByRef STR As String, ByRef Version As Double) As Object
-            HelixDiameter = GetTextToCharNew(s, c, STR)
-            Spacing = GetTextToCharNew(s, c, STR)
-            HelixThickness = GetTextToCharNew(s, c, STR)
-            Me.ShaftResistance = GetTextToCharNew(s, c, STR)
-            Me.QsAll = GetTextToCharNew(s, c, STR)
-            Me.AhelixEffective = GetTextToCharNew(s, c, STR)
+            HelixDiameter = UnitConversions.GetTextToCharNew(s, c, STR)
+            Spacing = UnitConversions.GetTextToCharNew(s, c, STR)
+            HelixThickness = UnitConversions.GetTextToCharNew(s, c, STR)
+            Me.ShaftResistance = UnitConversions.GetTextToCharNew(s, c, STR)
+            Me.QsAll = UnitConversions.GetTextToCharNew(s, c, STR)
+            Me.AhelixEffective = UnitConversions.GetTextToCharNew(s, c, STR)
             Shape = ShapeRectangular
             If Version >= 214 Then
-                Me.IsConcrete = GetTextToCharNew(s, c, STR)
+                Me.IsConcrete = UnitConversions.GetTextToCharNew(s, c, STR)
             Else
                 IsConcrete = False
             End If
-            Pitch = GetTextToCharNew(s, c, vbNewLine)
+            Pitch = UnitConversions.GetTextToCharNew(s, c, vbNewLine)
         End Function
         Public Overloads Sub WriteToXML(ByRef x As System.Xml.XmlWriter, ByRef ID As String)
             x.WriteStartElement("HelicalAnchor")

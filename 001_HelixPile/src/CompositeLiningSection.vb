@@ -27,29 +27,29 @@ Friend Class CompositeLiningSection
         Me.type = LiningType.Lattice
         Me.name = name
 
-        If Project3D.GeneralInfo.UnitSystem = BinaryResources.GetInt(3) Then
-            SectionWidth = BinaryResources.GetDouble(448) * Project3D.GeneralInfo.Scale
-            SprayInWidth = BinaryResources.GetDouble(3078) * Project3D.GeneralInfo.Scale
+        If CountryLookup.Project3D.GeneralInfo.UnitSystem = BinaryResources.GetInt(3) Then
+            SectionWidth = BinaryResources.GetDouble(448) * CountryLookup.Project3D.GeneralInfo.Scale
+            SprayInWidth = BinaryResources.GetDouble(3078) * CountryLookup.Project3D.GeneralInfo.Scale
             hasrib = False
             hasLatticebeam = False
             HasSprayin = False
             ReinforcementSets.Clear()
             Dim Rx As New SectionModule.RebarGroup
-            Rx.Space = BinaryResources.GetDouble(448) * Project3D.GeneralInfo.Scale
-            Rx.Bar = RebarFrom(Rebars(), "Rx24")
-            Rx.CentreCoord = BinaryResources.GetDouble(3079) * Project3D.GeneralInfo.Scale
+            Rx.Space = BinaryResources.GetDouble(448) * CountryLookup.Project3D.GeneralInfo.Scale
+            Rx.Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Rx24")
+            Rx.CentreCoord = BinaryResources.GetDouble(3079) * CountryLookup.Project3D.GeneralInfo.Scale
             ReinforcementSets.Add(Rx)
 
             Dim Ry As New SectionModule.RebarGroup
-            Ry.Space = BinaryResources.GetDouble(448) * Project3D.GeneralInfo.Scale
-            Ry.Bar = RebarFrom(Rebars(), "Rx24")
-            Ry.CentreCoord = BinaryResources.GetDouble(709) * Project3D.GeneralInfo.Scale
+            Ry.Space = BinaryResources.GetDouble(448) * CountryLookup.Project3D.GeneralInfo.Scale
+            Ry.Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Rx24")
+            Ry.CentreCoord = BinaryResources.GetDouble(709) * CountryLookup.Project3D.GeneralInfo.Scale
             ReinforcementSets.Add(Ry)
 
 
             'setup steel rib data
 
-            GetSteelBeamFromDataBaseNew("HEB240", SteelBeam.SteelSection, UnitConversions.IsDesignMode, Project3D.GeneralInfo.UnitSystem, True)
+            GetSteelBeamFromDataBaseNew("HEB240", SteelBeam.SteelSection, UnitConversions.IsDesignMode, CountryLookup.Project3D.GeneralInfo.UnitSystem, True)
             SteelBeam.SteelSection.Type = BMType.Rib
             Srib = BinaryResources.GetDouble(88)
             SteelBeam.CentroidX = BinaryResources.GetDouble(60)
@@ -71,19 +71,19 @@ Friend Class CompositeLiningSection
             ReinforcementSets.Clear()
             Dim Rx As New SectionModule.RebarGroup
             Rx.Space = BinaryResources.GetDouble(95)
-            Rx.Bar = RebarFrom(Rebars(), "Rx24")
-            Rx.CentreCoord = BinaryResources.GetDouble(16) * Project3D.GeneralInfo.Scale
+            Rx.Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Rx24")
+            Rx.CentreCoord = BinaryResources.GetDouble(16) * CountryLookup.Project3D.GeneralInfo.Scale
             ReinforcementSets.Add(Rx)
 
             Dim Ry As New SectionModule.RebarGroup
             Ry.Space = BinaryResources.GetDouble(95)
-            Ry.Bar = RebarFrom(Rebars(), "Rx24")
-            Ry.CentreCoord = BinaryResources.GetDouble(155) * Project3D.GeneralInfo.Scale
+            Ry.Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Rx24")
+            Ry.CentreCoord = BinaryResources.GetDouble(155) * CountryLookup.Project3D.GeneralInfo.Scale
             ReinforcementSets.Add(Ry)
 
 
             'setup steel rib data
-            GetSteelBeamFromDataBaseNew("HEB240", SteelBeam.SteelSection, UnitConversions.IsDesignMode, Project3D.GeneralInfo.UnitSystem, True)
+            GetSteelBeamFromDataBaseNew("HEB240", SteelBeam.SteelSection, UnitConversions.IsDesignMode, CountryLookup.Project3D.GeneralInfo.UnitSystem, True)
 
             SteelBeam.SteelSection.Type = BMType.Rib
             Srib = BinaryResources.GetDouble(325)
@@ -105,7 +105,7 @@ Friend Class CompositeLiningSection
         Me.type = LiningType.Lattice
         Me.name = Me.name
 
-        If Project3D.GeneralInfo.UnitSystem = 0 Then
+        If CountryLookup.Project3D.GeneralInfo.UnitSystem = 0 Then
             Me.name = "Lattice Girder"
             SectionWidth = BinaryResources.GetDouble(97)
             SprayInWidth = BinaryResources.GetDouble(195)
@@ -115,20 +115,20 @@ Friend Class CompositeLiningSection
             ReinforcementSets.Clear()
             Dim Rx As New SectionModule.RebarGroup
             Rx.Space = BinaryResources.GetDouble(95)
-            Rx.Bar = RebarFrom(Rebars(), "Rx24")
-            Rx.CentreCoord = BinaryResources.GetDouble(16) * Project3D.GeneralInfo.Scale
+            Rx.Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Rx24")
+            Rx.CentreCoord = BinaryResources.GetDouble(16) * CountryLookup.Project3D.GeneralInfo.Scale
             ReinforcementSets.Add(Rx)
 
             Dim Ry As New SectionModule.RebarGroup
             Ry.Space = BinaryResources.GetDouble(95)
-            Ry.Bar = RebarFrom(Rebars(), "Rx24")
-            Ry.CentreCoord = BinaryResources.GetDouble(155) * Project3D.GeneralInfo.Scale
+            Ry.Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Rx24")
+            Ry.CentreCoord = BinaryResources.GetDouble(155) * CountryLookup.Project3D.GeneralInfo.Scale
             ReinforcementSets.Add(Ry)
 
 
             'setup steel rib data
 
-            GetSteelBeamFromDataBaseNew("HEB240", SteelBeam.SteelSection, UnitConversions.IsDesignMode, Project3D.GeneralInfo.UnitSystem, True)
+            GetSteelBeamFromDataBaseNew("HEB240", SteelBeam.SteelSection, UnitConversions.IsDesignMode, CountryLookup.Project3D.GeneralInfo.UnitSystem, True)
             SteelBeam.SteelSection.Type = BMType.Rib
             Srib = BinaryResources.GetDouble(88)
             SteelBeam.CentroidX = BinaryResources.GetDouble(60)
@@ -150,19 +150,19 @@ Friend Class CompositeLiningSection
             ReinforcementSets.Clear()
             Dim Rx As New SectionModule.RebarGroup
             Rx.Space = BinaryResources.GetDouble(95)
-            Rx.Bar = RebarFrom(Rebars(), "Rx24")
-            Rx.CentreCoord = BinaryResources.GetDouble(16) * Project3D.GeneralInfo.Scale
+            Rx.Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Rx24")
+            Rx.CentreCoord = BinaryResources.GetDouble(16) * CountryLookup.Project3D.GeneralInfo.Scale
             ReinforcementSets.Add(Rx)
 
             Dim Ry As New SectionModule.RebarGroup
             Ry.Space = BinaryResources.GetDouble(95)
-            Ry.Bar = RebarFrom(Rebars(), "Rx24")
-            Ry.CentreCoord = BinaryResources.GetDouble(155) * Project3D.GeneralInfo.Scale
+            Ry.Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Rx24")
+            Ry.CentreCoord = BinaryResources.GetDouble(155) * CountryLookup.Project3D.GeneralInfo.Scale
             ReinforcementSets.Add(Ry)
 
 
             'setup steel rib data
-            GetSteelBeamFromDataBaseNew("HEB240", SteelBeam.SteelSection, UnitConversions.IsDesignMode, Project3D.GeneralInfo.UnitSystem, True)
+            GetSteelBeamFromDataBaseNew("HEB240", SteelBeam.SteelSection, UnitConversions.IsDesignMode, CountryLookup.Project3D.GeneralInfo.UnitSystem, True)
 
             SteelBeam.SteelSection.Type = BMType.Rib
             Srib = BinaryResources.GetDouble(325)
@@ -364,11 +364,11 @@ Friend Class CompositeLiningSection
 
         Srib *= U.D
 
-        CalculatePropertiesConv(U, infoNew, Project3D.Concrete, Project3D.Steel)
+        CalculatePropertiesConv(U, infoNew, CountryLookup.Project3D.Concrete, CountryLookup.Project3D.Steel)
     End Sub
     Public Sub ModifyUnits_ReinforcementSet(ByRef rebarSet As SectionModule.RebarGroup, ByRef U As UnitConversions.UnitConversion, ByRef DoRound As Boolean)
         'Simple Properties
-        ModifyUnits_Rebar(rebarSet.Bar, U, DoRound)
+        SlabDesign.ModifyUnits_Rebar(rebarSet.Bar, U, DoRound)
         rebarSet.SteelArea *= U.CrossSectionArea
         rebarSet.CentreCoord *= U.D
         rebarSet.Space *= U.D
@@ -405,16 +405,16 @@ Friend Class CompositeLiningSection
     End Sub
     Public Overrides Sub CalculatePropertieS()
 
-        If Project3D.GeneralInfo.UnitSystem = 1 Or Project3D.GeneralInfo.Finish = Project3D.GeneralInfo.Revision Then
-            ElasticModulusEq = Project3D.Concrete(concId).ElasticModulus / (Project3D.GeneralInfo.Span ^ BinaryResources.GetDouble(11))
+        If CountryLookup.Project3D.GeneralInfo.UnitSystem = 1 Or CountryLookup.Project3D.GeneralInfo.Finish = CountryLookup.Project3D.GeneralInfo.Revision Then
+            ElasticModulusEq = CountryLookup.Project3D.Concrete(concId).ElasticModulus / (CountryLookup.Project3D.GeneralInfo.Span ^ BinaryResources.GetDouble(11))
         Else
-            ElasticModulusEq = Project3D.Concrete(concId).ElasticModulus * Project3D.GeneralInfo.Width
+            ElasticModulusEq = CountryLookup.Project3D.Concrete(concId).ElasticModulus * CountryLookup.Project3D.GeneralInfo.Width
         End If
 
-        AreaEq = CalculateA(Project3D.Steel, Project3D.Concrete) * Project3D.GeneralInfo.Span ^ BinaryResources.GetDouble(11)
-        InertiaEq = CalculateI(Project3D.Steel, Project3D.Concrete) * Project3D.GeneralInfo.Span ^ BinaryResources.GetDouble(15)
-        HeightEq = CalculateH() * Project3D.GeneralInfo.Span
-        SectionModulusEq = CalculateW(Project3D.Steel, Project3D.Concrete) * Project3D.GeneralInfo.Span ^ BinaryResources.GetDouble(11)
+        AreaEq = CalculateA(CountryLookup.Project3D.Steel, CountryLookup.Project3D.Concrete) * CountryLookup.Project3D.GeneralInfo.Span ^ BinaryResources.GetDouble(11)
+        InertiaEq = CalculateI(CountryLookup.Project3D.Steel, CountryLookup.Project3D.Concrete) * CountryLookup.Project3D.GeneralInfo.Span ^ BinaryResources.GetDouble(15)
+        HeightEq = CalculateH() * CountryLookup.Project3D.GeneralInfo.Span
+        SectionModulusEq = CalculateW(CountryLookup.Project3D.Steel, CountryLookup.Project3D.Concrete) * CountryLookup.Project3D.GeneralInfo.Span ^ BinaryResources.GetDouble(11)
     End Sub
     Function CalculateH()
         Dim hc As Double = SectionWidth
@@ -440,7 +440,7 @@ Friend Class CompositeLiningSection
         ElseIf hasrib Then
             If HasSprayin Then ARebar = SectionWidth * (BinaryResources.GetDouble(9) * infoNew.Scale)
             If steelribid = -1 Then steelribid = 0
-            CalculateAConv = ARebar + (SteelBeam.SteelSection.A / (Srib * Project3D.GeneralInfo.Span)) * SteelMat(steelribid).ElasticModulus / ConcMat(concId).ElasticModulus
+            CalculateAConv = ARebar + (SteelBeam.SteelSection.A / (Srib * CountryLookup.Project3D.GeneralInfo.Span)) * SteelMat(steelribid).ElasticModulus / ConcMat(concId).ElasticModulus
         Else
             CalculateAConv = ARebar
         End If
@@ -449,29 +449,29 @@ Friend Class CompositeLiningSection
     Function CalculateA(ByRef SteelMat() As MaterialRoutines.Material, ByRef ConcMat() As MaterialRoutines.Material)
         'calculate Area of the section
         Dim ARebar As Double
-        ARebar = SectionWidth * (BinaryResources.GetDouble(9) * Project3D.GeneralInfo.Scale)
+        ARebar = SectionWidth * (BinaryResources.GetDouble(9) * CountryLookup.Project3D.GeneralInfo.Scale)
 
         'ADD latticebeam
         If hasLatticebeam = True Then
-            If HasSprayin Then ARebar = SectionWidth * (BinaryResources.GetDouble(9) * Project3D.GeneralInfo.Scale)
-            CalculateA = ARebar + (LatticeSection.GetSteelArea() / (LatticeSection.Spacing * Project3D.GeneralInfo.Span)) * SteelMat(LatticeSection.MaterialId).ElasticModulus / ConcMat(concId).ElasticModulus
+            If HasSprayin Then ARebar = SectionWidth * (BinaryResources.GetDouble(9) * CountryLookup.Project3D.GeneralInfo.Scale)
+            CalculateA = ARebar + (LatticeSection.GetSteelArea() / (LatticeSection.Spacing * CountryLookup.Project3D.GeneralInfo.Span)) * SteelMat(LatticeSection.MaterialId).ElasticModulus / ConcMat(concId).ElasticModulus
         ElseIf hasrib Then
-            If HasSprayin Then ARebar = SectionWidth * (BinaryResources.GetDouble(9) * Project3D.GeneralInfo.Scale)
+            If HasSprayin Then ARebar = SectionWidth * (BinaryResources.GetDouble(9) * CountryLookup.Project3D.GeneralInfo.Scale)
             If steelribid = -1 Then steelribid = 0
-            CalculateA = ARebar + (SteelBeam.SteelSection.A / (Srib * Project3D.GeneralInfo.Span)) * SteelMat(steelribid).ElasticModulus / ConcMat(concId).ElasticModulus
+            CalculateA = ARebar + (SteelBeam.SteelSection.A / (Srib * CountryLookup.Project3D.GeneralInfo.Span)) * SteelMat(steelribid).ElasticModulus / ConcMat(concId).ElasticModulus
         Else
             CalculateA = ARebar
         End If
     End Function
     Function CalculateW(ByRef SteelMat() As MaterialRoutines.Material, ByRef ConcMat() As MaterialRoutines.Material)
         Dim ARebar As Double
-        ARebar = SectionWidth * (BinaryResources.GetDouble(9) * Project3D.GeneralInfo.Scale) * ConcMat(concId).UnitWeight
+        ARebar = SectionWidth * (BinaryResources.GetDouble(9) * CountryLookup.Project3D.GeneralInfo.Scale) * ConcMat(concId).UnitWeight
         'ADD latticebeam
         If hasLatticebeam = True Then
-            CalculateW = ARebar + (LatticeSection.GetSteelArea() / (LatticeSection.Spacing * Project3D.GeneralInfo.Span)) * SteelMat(steelribid).UnitWeight
+            CalculateW = ARebar + (LatticeSection.GetSteelArea() / (LatticeSection.Spacing * CountryLookup.Project3D.GeneralInfo.Span)) * SteelMat(steelribid).UnitWeight
         ElseIf hasrib Then
             If steelribid = -1 Then steelribid = 0
-            CalculateW = ARebar + (SteelBeam.SteelSection.A / (Srib * Project3D.GeneralInfo.Span)) * SteelMat(steelribid).UnitWeight
+            CalculateW = ARebar + (SteelBeam.SteelSection.A / (Srib * CountryLookup.Project3D.GeneralInfo.Span)) * SteelMat(steelribid).UnitWeight
 
         Else
             CalculateW = ARebar
@@ -496,15 +496,15 @@ Friend Class CompositeLiningSection
     Function CalculateI(ByRef SteelMat() As MaterialRoutines.Material, ByRef ConcMat() As MaterialRoutines.Material)
         'calculate Inertia of the section
         Dim IRebar As Double
-        IRebar = BinaryResources.GetDouble(9) * Project3D.GeneralInfo.Scale * (SectionWidth ^ BinaryResources.GetDouble(43)) / BinaryResources.GetDouble(95)
+        IRebar = BinaryResources.GetDouble(9) * CountryLookup.Project3D.GeneralInfo.Scale * (SectionWidth ^ BinaryResources.GetDouble(43)) / BinaryResources.GetDouble(95)
 
         If hasLatticebeam = True Then
-            If HasSprayin Then IRebar = BinaryResources.GetDouble(9) * Project3D.GeneralInfo.Scale * (SectionWidth ^ BinaryResources.GetDouble(43)) / BinaryResources.GetDouble(95)
+            If HasSprayin Then IRebar = BinaryResources.GetDouble(9) * CountryLookup.Project3D.GeneralInfo.Scale * (SectionWidth ^ BinaryResources.GetDouble(43)) / BinaryResources.GetDouble(95)
 
-            CalculateI = IRebar + (LatticeSection.MomentOfInertiaX / (LatticeSection.Spacing * Project3D.GeneralInfo.Span)) * SteelMat(LatticeSection.MaterialId).ElasticModulus / ConcMat(concId).ElasticModulus
+            CalculateI = IRebar + (LatticeSection.MomentOfInertiaX / (LatticeSection.Spacing * CountryLookup.Project3D.GeneralInfo.Span)) * SteelMat(LatticeSection.MaterialId).ElasticModulus / ConcMat(concId).ElasticModulus
         ElseIf hasrib Then
-            If HasSprayin Then IRebar = BinaryResources.GetDouble(9) * Project3D.GeneralInfo.Scale * (SectionWidth ^ BinaryResources.GetDouble(43)) / BinaryResources.GetDouble(95)
-            CalculateI = IRebar + (SteelBeam.SteelSection.Ixx / (Srib * Project3D.GeneralInfo.Span)) * SteelMat(steelribid).ElasticModulus / ConcMat(concId).ElasticModulus
+            If HasSprayin Then IRebar = BinaryResources.GetDouble(9) * CountryLookup.Project3D.GeneralInfo.Scale * (SectionWidth ^ BinaryResources.GetDouble(43)) / BinaryResources.GetDouble(95)
+            CalculateI = IRebar + (SteelBeam.SteelSection.Ixx / (Srib * CountryLookup.Project3D.GeneralInfo.Span)) * SteelMat(steelribid).ElasticModulus / ConcMat(concId).ElasticModulus
         Else
             CalculateI = IRebar
         End If
@@ -580,8 +580,8 @@ Friend Class CompositeLiningSection
             Dim ts As SectionModule.PositionedSteelBeam = copyPositionedSteelBeam(Me.SteelBeam)
             ts.CentroidX = BinaryResources.GetDouble(8)
             ts.CentroidY = BinaryResources.GetDouble(8)
-            ts.SteelSection.E = Project3D.Steel(steelribid).ElasticModulus
-            ts.SteelSection.Fy = Project3D.Steel(steelribid).Stresses(0)
+            ts.SteelSection.E = CountryLookup.Project3D.Steel(steelribid).ElasticModulus
+            ts.SteelSection.Fy = CountryLookup.Project3D.Steel(steelribid).Stresses(0)
             ts.SteelSection.Rotation = ts.SteelSection.Rotation - BinaryResources.GetDouble(198)
 
             concreteSection1.SteelBeams.Add(ts)
@@ -606,13 +606,13 @@ Friend Class CompositeLiningSection
         If HasSprayin Then
             Dim sprayNodes = getSprayinNodes()
             sectionGraphics.drawFillPolygon(pen1, Brushes.LightGray, sprayNodes, scale, 0, 0)
-            Dim s As String = Math.Round(SectionWidth, Project3D.GeneralInfo.Alignment) & Project3D.GeneralInfo.Finish
+            Dim s As String = Math.Round(SectionWidth, CountryLookup.Project3D.GeneralInfo.Alignment) & CountryLookup.Project3D.GeneralInfo.Finish
             sectionGraphics.drawHorDim(-SectionWidth / BinaryResources.GetDouble(11), -Styp / BinaryResources.GetDouble(11), SectionWidth / BinaryResources.GetDouble(11), -Styp / BinaryResources.GetDouble(11), s, BinaryResources.GetDouble(1687) / scale, scale)
-            s = Math.Round(SprayInWidth, Project3D.GeneralInfo.Alignment) & Project3D.GeneralInfo.Finish
+            s = Math.Round(SprayInWidth, CountryLookup.Project3D.GeneralInfo.Alignment) & CountryLookup.Project3D.GeneralInfo.Finish
             sectionGraphics.drawHorDim(-SectionWidth / BinaryResources.GetDouble(11), -Styp / BinaryResources.GetDouble(43), SprayInWidth - SectionWidth / BinaryResources.GetDouble(11), -Styp / BinaryResources.GetDouble(43), s, 0, scale)
         Else
             sectionGraphics.drawFillRectangular(pen1, Brushes.LightGray, SectionWidth, Styp, scale, scale, 0, 0, True)
-            Dim s As String = Math.Round(SectionWidth, Project3D.GeneralInfo.Alignment) & Project3D.GeneralInfo.Finish
+            Dim s As String = Math.Round(SectionWidth, CountryLookup.Project3D.GeneralInfo.Alignment) & CountryLookup.Project3D.GeneralInfo.Finish
             sectionGraphics.drawHorDim(-SectionWidth / BinaryResources.GetDouble(11), -Styp / BinaryResources.GetDouble(11), SectionWidth / BinaryResources.GetDouble(11), -Styp / BinaryResources.GetDouble(11), s, BinaryResources.GetDouble(1687) / scale, scale)
 
         End If
@@ -632,7 +632,7 @@ Friend Class CompositeLiningSection
                 Dim y As Double
                 y = -Styp / BinaryResources.GetDouble(11) + BinaryResources.GetDouble(22) * spacing
 
-                sectionGraphics.drawVertDim(-SectionWidth / BinaryResources.GetDouble(11) + ReinforcementSets(i).CentreCoord, y, -SectionWidth / BinaryResources.GetDouble(11) + ReinforcementSets(i).CentreCoord, y + spacing, spacing & Project3D.GeneralInfo.Finish, BinaryResources.GetDouble(16) * spacing, scale)
+                sectionGraphics.drawVertDim(-SectionWidth / BinaryResources.GetDouble(11) + ReinforcementSets(i).CentreCoord, y, -SectionWidth / BinaryResources.GetDouble(11) + ReinforcementSets(i).CentreCoord, y + spacing, spacing & CountryLookup.Project3D.GeneralInfo.Finish, BinaryResources.GetDouble(16) * spacing, scale)
                 Do While y < Styp / BinaryResources.GetDouble(11)
                     sectionGraphics.drawFillCircle(pen1, Brushes.Black, dia, scale, -SectionWidth / BinaryResources.GetDouble(11) + ReinforcementSets(i).CentreCoord, y, False)
                     y += spacing
@@ -644,7 +644,7 @@ Friend Class CompositeLiningSection
         If hasLatticebeam Then
             Dim x As Double = SectionWidth / BinaryResources.GetDouble(11)
             If Me.HasSprayin = True Then x = Math.Max(SectionWidth / BinaryResources.GetDouble(11), SprayInWidth - SectionWidth / BinaryResources.GetDouble(11))
-            sectionGraphics.drawVertDim(x, -LatticeSection.Spacing, x, 0, LatticeSection.Spacing & Project3D.GeneralInfo.Finish, BinaryResources.GetDouble(85) / scale, scale)
+            sectionGraphics.drawVertDim(x, -LatticeSection.Spacing, x, 0, LatticeSection.Spacing & CountryLookup.Project3D.GeneralInfo.Finish, BinaryResources.GetDouble(85) / scale, scale)
             LatticeSection.draw2dsection(sectionGraphics, scale, LatticeSection.Spacing, -SectionWidth / BinaryResources.GetDouble(11))
             LatticeSection.draw2dsection(sectionGraphics, scale, BinaryResources.GetDouble(8), -SectionWidth / BinaryResources.GetDouble(11))
             LatticeSection.draw2dsection(sectionGraphics, scale, -LatticeSection.Spacing, -SectionWidth / BinaryResources.GetDouble(11))
@@ -655,7 +655,7 @@ Friend Class CompositeLiningSection
             sectionGraphics.drawSteelBeam(Me.SteelBeam, Brushes.Red, Pens.Black, scale, scale, -SectionWidth / BinaryResources.GetDouble(11), Srib)
             sectionGraphics.drawSteelBeam(Me.SteelBeam, Brushes.Red, Pens.Black, scale, scale, -SectionWidth / BinaryResources.GetDouble(11), BinaryResources.GetDouble(8))
             sectionGraphics.drawSteelBeam(Me.SteelBeam, Brushes.Red, Pens.Black, scale, scale, -SectionWidth / BinaryResources.GetDouble(11), -Srib)
-            sectionGraphics.drawVertDim(x, -Srib, x, 0, Srib & Project3D.GeneralInfo.Finish, BinaryResources.GetDouble(85) / scale, scale)
+            sectionGraphics.drawVertDim(x, -Srib, x, 0, Srib & CountryLookup.Project3D.GeneralInfo.Finish, BinaryResources.GetDouble(85) / scale, scale)
         End If
 
         'set up graphics size and write everything on them

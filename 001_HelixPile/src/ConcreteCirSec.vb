@@ -60,15 +60,15 @@ Friend Class ConcreteCirSec
     Public Sub New(ByVal name As Object)
         Me.Name = name
         Me.ConcreteId = 0
-        Me.nameLong = Rebars(3).Name
-        Me.nameTrans = Rebars(1).Name
+        Me.nameLong = MOD_Concrete.Rebars(3).Name
+        Me.nameTrans = MOD_Concrete.Rebars(1).Name
         Me.SteelRebarId = 0
         Me.D = 50
         Me.hc = 5
         Me.Nlong = 10
-        Me.Along = Rebars(3).Ast
+        Me.Along = MOD_Concrete.Rebars(3).Ast
         Me.Nbundle = 1
-        Me.Atrans = Rebars(1).Ast
+        Me.Atrans = MOD_Concrete.Rebars(1).Ast
         Me.Strans = 10
         Me.ShearSpace = Me.hc * 2
         Me.sh = Me.ShearSpace
@@ -81,15 +81,15 @@ Friend Class ConcreteCirSec
         ' becomes 0, and an index past the end becomes the last entry.
         SteelRebarId = Math.Max(SteelRebarId, 0)
         ConcreteId = Math.Max(ConcreteId, 0)
-        SteelRebarId = Math.Min(SteelRebarId, RebarSteel.GetUpperBound(0))
-        ConcreteId = Math.Min(ConcreteId, Concrete.GetUpperBound(0))
+        SteelRebarId = Math.Min(SteelRebarId, ModMain.RebarSteel.GetUpperBound(0))
+        ConcreteId = Math.Min(ConcreteId, ModMain.Concrete.GetUpperBound(0))
     End Function
 
     Public Overrides Function getE()
         ' Only the lower bound is enforced here, so ConcreteId must already be within Concrete's
         ' bounds.
         ConcreteId = Math.Max(ConcreteId, 0)
-        getE = Concrete(ConcreteId).E
+        getE = ModMain.Concrete(ConcreteId).E
     End Function
 
     Public Overrides Function getI(Optional ByVal percentage As Single = 1, Optional ByVal previousSectionId As Integer = 0,
@@ -105,7 +105,7 @@ Friend Class ConcreteCirSec
         ' by Rotation, plus the parallel-axis term A·y². Internal beams count here, unlike in
         ' getA. For D=50 the concrete part alone is π·50⁴/64 ≈ 306,796.
         If Me.hasSteelBeams Then
-            Dim Ec As Single = Concrete.Item(ConcreteId).E
+            Dim Ec As Single = ModMain.Concrete.Item(ConcreteId).E
             Dim n As Integer = PositionedBeams.Count
             Dim FI As Single
             For i As Integer = 1 To n
@@ -134,7 +134,7 @@ Friend Class ConcreteCirSec
         ' Beam area is scaled by the modular ratio Ej/Ec, and only beams not flagged IsInternal
         ' are added. For D=50 the concrete area is π·50²/4 ≈ 1963.5.
         If Me.hasSteelBeams Then
-            Dim Ec As Single = Concrete.Item(ConcreteId).E
+            Dim Ec As Single = ModMain.Concrete.Item(ConcreteId).E
             Dim n As Integer = PositionedBeams.Count
             For i As Integer = 1 To n
                 If (Not PositionedBeams(i - 1).IsInternal) Then
@@ -156,19 +156,19 @@ Friend Class ConcreteCirSec
         Dim i As Integer
         Dim NN As Integer
         'dim area 
-        A = Math.PI * D ^ 2 / 4 * Concrete(ConcreteId).g
+        A = Math.PI * D ^ 2 / 4 * ModMain.Concrete(ConcreteId).g
 
         'add contribution of steel beams
         If hasSteelBeams Then
             'area of sub-beam
             NN = PositionedBeams.Count
             For i = 1 To NN
-                A = A + Steel(0).g * PositionedBeams(i - 1).BM.A
+                A = A + ModMain.Steel(0).g * PositionedBeams(i - 1).BM.A
             Next
         End If
         ' Project3D.DesignSections(0) must exist. If water unit weight times ConvG is zero, the
         ' Double division yields Infinity or NaN rather than an error.
-        getMass = A / (Project3D.DesignSections(0).Water.g * Project3D.DesignSections(0).ProjectInfo.ConvG)
+        getMass = A / (MOD_3D_Project.Project3D.DesignSections(0).Water.g * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.ConvG)
 
     End Function
     Public Overrides Function getAbearing(Optional ByVal Isplugged As Boolean = False, Optional ByVal percentage As Single = 1, Optional ByVal previousSectionId As Integer = 0,
@@ -178,7 +178,7 @@ Friend Class ConcreteCirSec
         ' getA. It writes the shared Aeq field, so Aeq holds whichever of getA or getAbearing ran
         ' last.
         If Me.hasSteelBeams Then
-            Dim Ec As Single = Concrete.Item(ConcreteId).E
+            Dim Ec As Single = ModMain.Concrete.Item(ConcreteId).E
             Dim n As Integer = PositionedBeams.Count
             For i As Integer = 1 To n
                 If (Not PositionedBeams(i - 1).IsInternal) Then
@@ -357,7 +357,7 @@ Friend Class ConcreteCirSec
            Optional ByVal previousSectionId As Integer = 0)
 
         SideGraphics.define(illustration, illustration.BackColor, True, mybuffer)
-        SideGraphics.inputDrawdata(D * GeneralInfo.ConvDX, Lall, DL, pointofAxis, Li, scaleX, scaleY)
+        SideGraphics.inputDrawdata(D * MOD_3D_Project.GeneralInfo.ConvDX, Lall, DL, pointofAxis, Li, scaleX, scaleY)
         SideGraphics.draw()
     End Sub
 
@@ -374,7 +374,7 @@ Friend Class ConcreteCirSec
         x.WriteElementString("SectionType", SectionType)
         
         ' SectionType and UnitSystem are written, but ReadFromXML has no case for them.
-        x.WriteElementString("UnitSystem", Project3D.GeneralInfo.UnitSystem)
+        x.WriteElementString("UnitSystem", MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
         x.WriteElementString("Name", Name)
         x.WriteElementString("D", D)
         x.WriteElementString("hc", hc)
@@ -657,8 +657,8 @@ Friend Class ConcreteCirSec
         Me.Nlong = Nlong
         Me.nameLong = barName
 
-        Atrans = Rebars(0).Ast
-        nameTrans = Rebars(0).Name
+        Atrans = MOD_Concrete.Rebars(0).Ast
+        nameTrans = MOD_Concrete.Rebars(0).Name
 
         Me.ConcreteId = concreteIndex
         Me.SteelRebarId = steelRebarIndex
@@ -696,20 +696,20 @@ Friend Class ConcreteCirSec
         Dim NSteels As Boolean
         PHIc = GFRP_DesignCode.Return_PHI_MAT(True, True)
 
-        SectionConcreteSection.SetFcFy(Concrete, RebarSteel)
+        SectionConcreteSection.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
         SectionConcreteSection.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
 
-        DetailedSection.SetFromConcreteSection(SectionConcreteSection, 0.0R, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
-        DetailedSection.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSection, ConcreteCodes(ConcCodeIndex), PHIc, Project3D.GeneralInfo, False, False, 0)
+        DetailedSection.SetFromConcreteSection(SectionConcreteSection, 0.0R, True, True, True, 0, True, 2, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
+        DetailedSection.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, SectionConcreteSection, ConcreteCodes(ConcCodeIndex), PHIc, MOD_3D_Project.Project3D.GeneralInfo, False, False, 0)
 
         SectionConcreteSectionYY = New ConcreteSection(1)
         SectionConcreteSection.Copy(SectionConcreteSectionYY)
-        SectionConcreteSectionYY.SetFcFy(Concrete, RebarSteel)
+        SectionConcreteSectionYY.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
 
         SectionConcreteSectionYY.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
         DetailedSectionYY = New ConcreteDetailedSection
 
-        DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, Math.PI / 2, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
+        DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, Math.PI / 2, True, True, True, 0, True, 2, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
 
         ' If the flag is off, or every beam is type 1 or 5, the YY envelope is copied from XX
         ' instead of generated. Any other beam type forces a separate envelope at π/2.
@@ -726,7 +726,7 @@ Friend Class ConcreteCirSec
             Array_Copy(DetailedSection.Menv, DetailedSectionYY.Menv)
             Array_Copy(DetailedSection.Nenv, DetailedSectionYY.Nenv)
         Else
-            DetailedSectionYY.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), PHIc, Project3D.GeneralInfo, False, True, Math.PI / 2)
+            DetailedSectionYY.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), PHIc, MOD_3D_Project.Project3D.GeneralInfo, False, True, Math.PI / 2)
         End If
 
     End Sub
@@ -755,13 +755,13 @@ Friend Class ConcreteCirSec
 
     Public Function getConcreteSection()
         'Assegno le dimensioni e il rivestimento delle sezioni in calcestruzzo nella libreria
-        SectionConcreteSection.SetFcFy(Concrete, RebarSteel)
+        SectionConcreteSection.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
         ' Re-syncs diameter and cover from the fields before handing out the section. Under
         ' UnitSystem 6 the diameter is rounded to 6 decimals.
         SectionConcreteSection.H = D
 
         SectionConcreteSection.RStop(0).C = hc
-        If Project3D.GeneralInfo.UnitSystem = 6 Then
+        If MOD_3D_Project.Project3D.GeneralInfo.UnitSystem = 6 Then
             SectionConcreteSection.H = Math.Round(SectionConcreteSection.H, 6)
         End If
 
@@ -817,7 +817,7 @@ Friend Class ConcreteCirSec
         ElseIf Type = 2 Then
             S = "Section Dimensions"
         ElseIf Type = 3 Then
-            S = "D=" & D & GeneralInfo.UnitD
+            S = "D=" & D & MOD_3D_Project.GeneralInfo.UnitD
             If SectionConcreteSection IsNot Nothing Then
                 Dim Rp As Double = SectionConcreteSection.ReturnReinforcementPercent()
 
@@ -848,7 +848,7 @@ Friend Class ConcreteCirSec
         End If
 
         string1(1, 0) = "Section Dimensions"
-        string1(1, 1) = "D=" & D & GeneralInfo.UnitD
+        string1(1, 1) = "D=" & D & MOD_3D_Project.GeneralInfo.UnitD
         If SectionConcreteSection IsNot Nothing Then
             Dim Rp As Double = SectionConcreteSection.ReturnReinforcementPercent()
             If Rp > 0 Then
@@ -914,7 +914,7 @@ Friend Class ConcreteCirSec
 
         ' Despite the name, this is the full diameter in drawing units; the ring radius is half of
         ' it.
-        Dim internalRadius As Double = D * GeneralInfo.ConvDX
+        Dim internalRadius As Double = D * MOD_3D_Project.GeneralInfo.ConvDX
         Dim j As Integer
         Dim vertices(98) As Single
 
@@ -1031,7 +1031,7 @@ Friend Class ConcreteCirSec
 
     Function SectionWireVertices(ByVal xc, ByVal yc, ByVal zc, ByVal thetax, ByVal thetay, ByVal thetaz, ByVal offset)
 
-        Dim internalRadius As Double = D * GeneralInfo.ConvDX + offset / 2, j As Integer
+        Dim internalRadius As Double = D * MOD_3D_Project.GeneralInfo.ConvDX + offset / 2, j As Integer
         Dim vertices(98) As Single
 
         'OUTER RADIUS
@@ -1155,15 +1155,15 @@ Friend Class ConcreteCirSec
     Public Sub GenerateSection(ByRef sectionId As Integer, ByRef materialId As Integer)
 
         Dim conversionFactorP As Double
-        Dim conversionFactorLL As Double = GeneralInfo.ConvDX ^ 4
-        Dim conversionFactorL2 As Double = GeneralInfo.ConvDX ^ 2
-        Dim conversionFactorL As Double = GeneralInfo.ConvDX
+        Dim conversionFactorLL As Double = MOD_3D_Project.GeneralInfo.ConvDX ^ 4
+        Dim conversionFactorL2 As Double = MOD_3D_Project.GeneralInfo.ConvDX ^ 2
+        Dim conversionFactorL As Double = MOD_3D_Project.GeneralInfo.ConvDX
 
         ' UnitSystem 1 uses 1/ConvDX² as the stress factor; every other system uses ConvE.
-        If GeneralInfo.UnitSystem = 1 Then
-            conversionFactorP = 1 / (GeneralInfo.ConvDX ^ 2)
+        If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Then
+            conversionFactorP = 1 / (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
         Else
-            conversionFactorP = GeneralInfo.ConvE
+            conversionFactorP = MOD_3D_Project.GeneralInfo.ConvE
         End If
 
         Dim AreaBarre As Single = Along
@@ -1178,23 +1178,23 @@ Friend Class ConcreteCirSec
         ' peak, and modulus E.
         concPop.id = materialId
         'Provo a vedere se corrisponde l'analisi della mesh. rispetto a quella senza barre imbarcando tutto
-        concPop.inputconcrete(Concrete(ConcreteId).Fc * conversionFactorP, 0.002, Concrete(ConcreteId).E * conversionFactorP)
+        concPop.inputconcrete(ModMain.Concrete(ConcreteId).Fc * conversionFactorP, 0.002, ModMain.Concrete(ConcreteId).E * conversionFactorP)
         concPop.printmaterial(concPop.id)
 
         Dim concP2 As New concPopovic
         concP2.id = materialId + 1
         'Provo a vedere se corrisponde l'analisi della mesh. rispetto a quella senza barre imbarcando tutto
-        concP2.inputconcrete(Concrete(ConcreteId).Fc * conversionFactorP, 0.002, Concrete(ConcreteId).E * conversionFactorP)
+        concP2.inputconcrete(ModMain.Concrete(ConcreteId).Fc * conversionFactorP, 0.002, ModMain.Concrete(ConcreteId).E * conversionFactorP)
         concP2.printmaterial(concP2.id)
 
 
         Dim steelMat As New steel01
         steelMat.id = materialId + 2
-        steelMat.inputsteel(RebarSteel(SteelRebarId).Fc * conversionFactorP, RebarSteel(SteelRebarId).E * conversionFactorP)
+        steelMat.inputsteel(ModMain.RebarSteel(SteelRebarId).Fc * conversionFactorP, ModMain.RebarSteel(SteelRebarId).E * conversionFactorP)
         steelMat.printmaterial(steelMat.id)
 
         Dim sec As New concreteCirc
-        sec.inputConcreteCircular(concPop.id, concP2.id, steelMat.id, D * conversionFactorL, hc * conversionFactorL, nbarre, AreaBarre * conversionFactorL2, Concrete(ConcreteId).E * conversionFactorP)
+        sec.inputConcreteCircular(concPop.id, concP2.id, steelMat.id, D * conversionFactorL, hc * conversionFactorL, nbarre, AreaBarre * conversionFactorL2, ModMain.Concrete(ConcreteId).E * conversionFactorP)
 
         Dim EA As Double
 
@@ -1226,7 +1226,7 @@ Friend Class ConcreteCirSec
 
         ' EA starts at zero and is set only here, to Ec/1.4 times the gross inertia πD⁴/64. For
         ' D=50 that inertia is ≈306,796.
-        EA += Concrete(ConcreteId).E * conversionFactorP / 1.4# * ((Math.PI * D ^ 4) / 64)
+        EA += ModMain.Concrete(ConcreteId).E * conversionFactorP / 1.4# * ((Math.PI * D ^ 4) / 64)
 
         sec.PrintSection(sectionId, EA)
         ' OpenseesSectionid keeps the id just written, before the caller's counter moves on.

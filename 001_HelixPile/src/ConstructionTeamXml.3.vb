@@ -66,9 +66,9 @@ Partial Friend Module ConstructionTeamXml
     Public Sub WriteConstructionTeamToXML(ByRef xmlOut As System.Xml.XmlWriter, ByRef A As ConstructionTeam, ByRef THIS_NAME As String, ByRef DEL_NAME As String)
         xmlOut.WriteStartElement(THIS_NAME)
         xmlOut.WriteAttributeString(DEL_NAME, "REGULAR")
-        WriteBooleanArrayToXM(xmlOut, "SHIFT_EFF_USE", A.SHIFT_EFF_USE, "INTEGER")
-        WriteDoubleArrayToXM(xmlOut, "SHIFT_EFF", A.SHIFT_EFF, "INTEGER")
-        WriteDoubleArrayToXM(xmlOut, "SHIFT_Cost_F", A.SHIFT_Cost_F, "INTEGER")
+        XmlStore.WriteBooleanArrayToXM(xmlOut, "SHIFT_EFF_USE", A.SHIFT_EFF_USE, "INTEGER")
+        XmlStore.WriteDoubleArrayToXM(xmlOut, "SHIFT_EFF", A.SHIFT_EFF, "INTEGER")
+        XmlStore.WriteDoubleArrayToXM(xmlOut, "SHIFT_Cost_F", A.SHIFT_Cost_F, "INTEGER")
 
         xmlOut.WriteElementString("Use_Wall_CONC_Delay", A.Use_Wall_CONC_Delay)
         xmlOut.WriteElementString("Use_Wall_Delay_ALL", A.Use_Wall_Delay_ALL)
@@ -112,11 +112,11 @@ Partial Friend Module ConstructionTeamXml
         For Each i As Xml.XmlNode In X.ChildNodes
             Select Case i.LocalName
                 Case "SHIFT_EFF_USE"
-                    ReadBooleanArrayFromXML(i, A.SHIFT_EFF_USE)
+                    XmlStore.ReadBooleanArrayFromXML(i, A.SHIFT_EFF_USE)
                 Case "SHIFT_EFF"
-                    ReadDoubleArrayFromXML(i, A.SHIFT_EFF)
+                    XmlStore.ReadDoubleArrayFromXML(i, A.SHIFT_EFF)
                 Case "SHIFT_Cost_F"
-                    ReadDoubleArrayFromXML(i, A.SHIFT_Cost_F)
+                    XmlStore.ReadDoubleArrayFromXML(i, A.SHIFT_Cost_F)
                 Case "Use_Wall_CONC_Delay"
                     A.Use_Wall_CONC_Delay = CBool(i.InnerText)
                 Case "Use_Wall_Delay_ALL"

@@ -275,7 +275,7 @@ Partial Module ConstructionTeamXml
             Loop
 
             astr = "|"
-            Smart_DecimalStringReplace(input_, astr)
+            UnitConversions.Smart_DecimalStringReplace(input_, astr)
             Dim dummy23h As Integer = input_.Length
         Catch ex As Exception
 

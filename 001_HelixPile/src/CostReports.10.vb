@@ -24,7 +24,7 @@ Partial Module CostReports
                 tlv = String.Concat(tlv, textLine, "*")
             Loop
 
-            Dim ds As String = Return_CurrentDecimal()
+            Dim ds As String = UnitConversions.Return_CurrentDecimal()
             If ds = ". " Then
                 tlv = tlv.Replace(", ", ds)
             Else

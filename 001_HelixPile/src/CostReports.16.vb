@@ -107,8 +107,8 @@ DeleteDoubles1:
             ReDim m_Array2(Xupper1)
             ReDim X3(Xupper1)
             For i = 0 To Xupper1
-                m_Array2(i) = Y_Surface(Sb, m_Array(i), Stages(Sb), Excav, GI, False)
-                X3(i) = Y_Surface(Sa, m_Array(i), Stages(Sa), Excav, GI, False)
+                m_Array2(i) = SurfaceCalculations.Y_Surface(Sb, m_Array(i), Stages(Sb), Excav, GI, False)
+                X3(i) = SurfaceCalculations.Y_Surface(Sa, m_Array(i), Stages(Sa), Excav, GI, False)
             Next
             For i = 0 To Xupper1 - N_Elements
                 ' Each strip is a trapezoid between two neighbouring merged X values, with height
@@ -192,8 +192,8 @@ DeleteDoubles:
         ReDim m_Array2(Xupper1)
         ReDim X3(Xupper1)
         For i = 0 To Xupper1
-            m_Array2(i) = Y_Surface(Sb, m_Array(i), Stages(Sb), Excav, GI, False)
-            X3(i) = Y_Surface(Sa, m_Array(i), Stages(Sa), Excav, GI, False)
+            m_Array2(i) = SurfaceCalculations.Y_Surface(Sb, m_Array(i), Stages(Sb), Excav, GI, False)
+            X3(i) = SurfaceCalculations.Y_Surface(Sa, m_Array(i), Stages(Sa), Excav, GI, False)
         Next
         For i = 0 To Xupper1 - N_Elements
             ' Same trapezoid rule as the left side: the sign of (Sa elevation - Sb elevation)

@@ -451,7 +451,7 @@ out:
     Public Sub Save_Default_GeneralCost(ByRef C_RM As CostInputs, FileName As String, ByRef C_RMC As Currency, ByRef UnitSystem As Integer, ByRef apo As String, ByRef CM As CountryLookup.ProjectModel)
         Dim fi As Integer = 1199
         Dim lin As String
-        Default_GeneralCost_To_String(C_RM, FileName, lin, UnitSystem, apo, MyVersion, CM)
+        Default_GeneralCost_To_String(C_RM, FileName, lin, UnitSystem, apo, UnitConversions.MyVersion, CM)
         Try
             FileOpen(fi, FileName, OpenMode.Output)
 
@@ -464,7 +464,7 @@ out:
         Dim fi As Integer = 1199
         Dim lin As String
 
-        Deep_Cost_Options_To_String(lin, C_RM, APO, MyVersion)
+        Deep_Cost_Options_To_String(lin, C_RM, APO, UnitConversions.MyVersion)
         Try
             FileOpen(fi, FileName, OpenMode.Output)
             PrintLine(fi, lin)
@@ -478,12 +478,12 @@ out:
         Dim lin2 As String = ""
 
 
-        lin &= MyVersion & PrintLineUsedObjects
+        lin &= UnitConversions.MyVersion & PrintLineUsedObjects
         '1 - Deep_Cost_Options_To_String
-        Deep_Cost_Options_To_String(lin, C_RM, APO, MyVersion)
+        Deep_Cost_Options_To_String(lin, C_RM, APO, UnitConversions.MyVersion)
         '2 - Default General Cost to String
         Dim NewFileName As String = ProjectFolder & DeepCostsFile
-        Default_GeneralCost_To_String(Data.cp(0), NewFileName, lin2, Data.GeneralInfo.UnitSystem, APO, MyVersion, Data)
+        Default_GeneralCost_To_String(Data.cp(0), NewFileName, lin2, Data.GeneralInfo.UnitSystem, APO, UnitConversions.MyVersion, Data)
         lin &= lin2
 
         Try

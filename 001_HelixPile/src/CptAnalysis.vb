@@ -103,8 +103,8 @@ Partial Module CptAnalysis
     End Class
     Public Sub CPTFromString(ByRef Ld As String, ByRef lcptl As List(Of CptSounding), ByRef path As String, ByRef Pslow As Double, ByRef i_kar As Integer)
         Dim num_of_CptLogs As Integer
-        GetTextToCharNew(Ld, i_kar)
-        num_of_CptLogs = GetTextToCharNew(Ld, i_kar)
+        UnitConversions.GetTextToCharNew(Ld, i_kar)
+        num_of_CptLogs = UnitConversions.GetTextToCharNew(Ld, i_kar)
         lcptl.Clear()
         If num_of_CptLogs >= 0 Then
             For i As Integer = 0 To num_of_CptLogs
@@ -118,7 +118,7 @@ Partial Module CptAnalysis
             Catch ex As Exception
             End Try
         End If
-        Call GetTextToCharNew(Ld, i_kar)
+        Call UnitConversions.GetTextToCharNew(Ld, i_kar)
     End Sub
     Public Function CPTToString(ByRef lcptl As List(Of CptSounding), ByRef ldout As String, Pslow As Double) As String
         CPTToString += TextDecoder.Decode("", 60599)

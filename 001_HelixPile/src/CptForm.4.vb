@@ -25,19 +25,19 @@ Partial Public Class CptForm
     Private Sub OpenfileCPT_Ok(ByVal sender As Object, ByVal e As CancelEventArgs) Handles CptOpenFileDialog.FileOk
         Dim ID_NEW As Integer = -1
         ID_NEW = _cptRecords.Count
-        Dim CPT_foo As CptAnalysis.CptSounding = New CptAnalysis.CptSounding(Project3D.GeneralInfo.UnitSystem)
+        Dim CPT_foo As CptAnalysis.CptSounding = New CptAnalysis.CptSounding(CountryLookup.Project3D.GeneralInfo.UnitSystem)
         Try
             FileOpen(1, CptOpenFileDialog.FileName, OpenMode.Input)
             If CptOpenFileDialog.FileName.ToUpper.EndsWith(".CPT") Then
-                CPT_foo.ImportGregDrillingRecord(1, Project3D.GeneralInfo)
+                CPT_foo.ImportGregDrillingRecord(1, CountryLookup.Project3D.GeneralInfo)
                 CPT_foo.Name = "CPT" & CStr(ID_NEW + 1)
             ElseIf CptOpenFileDialog.FileName.ToUpper.EndsWith(".SVC") Then
-                CPT_foo.ImportAcsDrillingRecord(1, Project3D.GeneralInfo)
+                CPT_foo.ImportAcsDrillingRecord(1, CountryLookup.Project3D.GeneralInfo)
             ElseIf CptOpenFileDialog.FileName.ToUpper.EndsWith(".GEF") Then
-                CPT_foo.ImportGEFDrillingRecord(1, Project3D.GeneralInfo)
+                CPT_foo.ImportGEFDrillingRecord(1, CountryLookup.Project3D.GeneralInfo)
                 CPT_foo.Name = "CPT" & CStr(ID_NEW + 1)
             Else
-                CPT_foo.ImportGeneralTab(1, Project3D.GeneralInfo)
+                CPT_foo.ImportGeneralTab(1, CountryLookup.Project3D.GeneralInfo)
                 CPT_foo.Name = "CPT" & CStr(ID_NEW + 1)
             End If
             ID_NEW = _cptRecords.Count
@@ -74,7 +74,7 @@ Partial Public Class CptForm
         Dim ID_At_working As Integer = BoringList.SelectedIndex
         Try
             If ID_At_working >= 0 Then
-                Call _cptRecords(ID_At_working).ProcessProperties(Project3D.GeneralInfo, Project3D.DesignSections(0).Water.gamma)
+                Call _cptRecords(ID_At_working).ProcessProperties(CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D.DesignSections(0).Water.gamma)
                 UpdateCPTform(_cptRecords(ID_At_working))
             End If
         Catch exc As Exception

@@ -69,40 +69,40 @@ Partial Module DeformationPlotHelpers
                 'plot values for meshes and set texcoords:
                 If UnitConversions.ActiveLayer = 1 Then
                     'x
-                    Dim gd As Drawing.Color = getColor(Dx(n), DxMin, Dxmax, False)
-                    cpos = getColorBarPosition(Dx(n), DxMin, Dxmax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(Dx(n), DxMin, Dxmax, False)
+                    cpos = ColorMath.getColorBarPosition(Dx(n), DxMin, Dxmax, False)
                 ElseIf UnitConversions.ActiveLayer = 2 Then
                     'y
-                    Dim gd As Drawing.Color = getColor(Dy(n), DyMin, Dymax, False)
-                    cpos = getColorBarPosition(Dy(n), DyMin, Dymax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(Dy(n), DyMin, Dymax, False)
+                    cpos = ColorMath.getColorBarPosition(Dy(n), DyMin, Dymax, False)
                 ElseIf UnitConversions.ActiveLayer = 3 Then
                     'z
-                    Dim gd As Drawing.Color = getColor(Dz(n), AgMin, AgMax, True)
-                    cpos = getColorBarPosition(Dz(n), AgMin, AgMax, True)
+                    Dim gd As Drawing.Color = ColorMath.getColor(Dz(n), AgMin, AgMax, True)
+                    cpos = ColorMath.getColorBarPosition(Dz(n), AgMin, AgMax, True)
                 ElseIf UnitConversions.ActiveLayer = 4 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries1(n), ArMin, ArMax, False)
-                    cpos = getColorBarPosition(ContourSeries1(n), ArMin, ArMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries1(n), ArMin, ArMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries1(n), ArMin, ArMax, False)
                 ElseIf UnitConversions.ActiveLayer = 5 Then
-                    Dim gd As Drawing.Color = getColor(Capacity(n), AsMin, AsMax, False)
-                    cpos = getColorBarPosition(Capacity(n), AsMin, AsMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(Capacity(n), AsMin, AsMax, False)
+                    cpos = ColorMath.getColorBarPosition(Capacity(n), AsMin, AsMax, False)
                 ElseIf UnitConversions.ActiveLayer = 6 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries3(n), AoMin, AoMax, False)
-                    cpos = getColorBarPosition(ContourSeries3(n), AoMin, AoMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries3(n), AoMin, AoMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries3(n), AoMin, AoMax, False)
                 ElseIf UnitConversions.ActiveLayer = 7 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries4(n), ApMin, ApMax, False)
-                    cpos = getColorBarPosition(ContourSeries4(n), ApMin, ApMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries4(n), ApMin, ApMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries4(n), ApMin, ApMax, False)
                 ElseIf UnitConversions.ActiveLayer = 8 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries5(n), AkMin, AkMax, False)
-                    cpos = getColorBarPosition(ContourSeries5(n), AkMin, AkMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries5(n), AkMin, AkMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries5(n), AkMin, AkMax, False)
                 ElseIf UnitConversions.ActiveLayer = 9 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries6(n), AhMin, AhMax, False)
-                    cpos = getColorBarPosition(ContourSeries6(n), AhMin, AhMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries6(n), AhMin, AhMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries6(n), AhMin, AhMax, False)
                 ElseIf UnitConversions.ActiveLayer = 10 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries7(n), AiMin, AiMax, False)
-                    cpos = getColorBarPosition(ContourSeries7(n), AiMin, AiMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries7(n), AiMin, AiMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries7(n), AiMin, AiMax, False)
                 ElseIf UnitConversions.ActiveLayer = 11 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries8(n), AjMin, AjMax, False)
-                    cpos = getColorBarPosition(ContourSeries8(n), AjMin, AjMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries8(n), AjMin, AjMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries8(n), AjMin, AjMax, False)
                 Else
                     ' An ActiveLayer outside 1 to 11 gives a fixed position rather than a result
                     ' value.
@@ -128,47 +128,47 @@ Partial Module DeformationPlotHelpers
                 'plot values for meshes and set texcoords:
                 If UnitConversions.ActiveLayer = 1 Then
                     'x
-                    Dim gd As Drawing.Color = getColor(Dx(n), DxMin, Dxmax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(Dx(n), DxMin, Dxmax, False)
 
-                    cpos = getColorBarPosition(Dx(n), DxMin, Dxmax, False)
+                    cpos = ColorMath.getColorBarPosition(Dx(n), DxMin, Dxmax, False)
 
                 ElseIf UnitConversions.ActiveLayer = 2 Then
                     'y
-                    Dim gd As Drawing.Color = getColor(Dy(n), DyMin, Dymax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(Dy(n), DyMin, Dymax, False)
 
-                    cpos = getColorBarPosition(Dy(n), DyMin, Dymax, False)
+                    cpos = ColorMath.getColorBarPosition(Dy(n), DyMin, Dymax, False)
                 ElseIf UnitConversions.ActiveLayer = 3 Then
                     'z
-                    Dim gd As Drawing.Color = getColor(Dz(n), AgMin, AgMax, True)
-                    cpos = getColorBarPosition(Dz(n), AgMin, AgMax, True)
+                    Dim gd As Drawing.Color = ColorMath.getColor(Dz(n), AgMin, AgMax, True)
+                    cpos = ColorMath.getColorBarPosition(Dz(n), AgMin, AgMax, True)
 
                 ElseIf UnitConversions.ActiveLayer = 4 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries1(n), ArMin, ArMax, False)
-                    cpos = getColorBarPosition(ContourSeries1(n), ArMin, ArMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries1(n), ArMin, ArMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries1(n), ArMin, ArMax, False)
                 ElseIf UnitConversions.ActiveLayer = 5 Then
-                    Dim gd As Drawing.Color = getColor(Capacity(n), AsMin, AsMax, False)
-                    cpos = getColorBarPosition(Capacity(n), AsMin, AsMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(Capacity(n), AsMin, AsMax, False)
+                    cpos = ColorMath.getColorBarPosition(Capacity(n), AsMin, AsMax, False)
                 ElseIf UnitConversions.ActiveLayer = 6 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries3(n), AoMin, AoMax, False)
-                    cpos = getColorBarPosition(ContourSeries3(n), AoMin, AoMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries3(n), AoMin, AoMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries3(n), AoMin, AoMax, False)
                 ElseIf UnitConversions.ActiveLayer = 7 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries4(n), ApMin, ApMax, False)
-                    cpos = getColorBarPosition(ContourSeries4(n), ApMin, ApMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries4(n), ApMin, ApMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries4(n), ApMin, ApMax, False)
                 ElseIf UnitConversions.ActiveLayer = 8 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries5(n), AkMin, AkMax, False)
-                    cpos = getColorBarPosition(ContourSeries5(n), AkMin, AkMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries5(n), AkMin, AkMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries5(n), AkMin, AkMax, False)
                 ElseIf UnitConversions.ActiveLayer = 9 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries6(n), AhMin, AhMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries6(n), AhMin, AhMax, False)
 
-                    cpos = getColorBarPosition(ContourSeries6(n), AhMin, AhMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries6(n), AhMin, AhMax, False)
 
                 ElseIf UnitConversions.ActiveLayer = 10 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries7(n), AiMin, AiMax, False)
-                    cpos = getColorBarPosition(ContourSeries7(n), AiMin, AiMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries7(n), AiMin, AiMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries7(n), AiMin, AiMax, False)
                 ElseIf UnitConversions.ActiveLayer = 11 Then
-                    Dim gd As Drawing.Color = getColor(ContourSeries8(n), AjMin, AjMax, False)
+                    Dim gd As Drawing.Color = ColorMath.getColor(ContourSeries8(n), AjMin, AjMax, False)
 
-                    cpos = getColorBarPosition(ContourSeries8(n), AjMin, AjMax, False)
+                    cpos = ColorMath.getColorBarPosition(ContourSeries8(n), AjMin, AjMax, False)
                 Else
                     cpos = BinaryResources.GetDouble(8)
 

@@ -150,8 +150,8 @@ Partial Module DownDragModule
                 ShaftDisps(I) = uliti.ths(Node_).SoilSettlement(I) - uliti.ths(Node_).SoilSettlement(uppbnd)
                 TipDisp(I) = uliti.ths(Node_).PYpileRES(I).DZ - uliti.ths(Node_).PYpileRES(uppbnd).DZ
 
-                CopyPYresponse(uliti.ths(Node_).PYResponsesP(I), p1(I))
-                CopyPYresponse(uliti.ths(Node_).PYResponsesR(I), r1(I))
+                PileResultCopier.CopyPYresponse(uliti.ths(Node_).PYResponsesP(I), p1(I))
+                PileResultCopier.CopyPYresponse(uliti.ths(Node_).PYResponsesR(I), r1(I))
 
                 'distance to first node
 
@@ -191,14 +191,14 @@ Partial Module DownDragModule
                     If Find_VALatX(uliti.SS.Curves(Node_).Displacement, uliti.SS.Curves(Node_).Pressure, WORK2, DIFFAT2, 0) Then
                         If VAL_IsWithinTolerance(DIFFAT2, S1, S1 * RATIO) = True Then
                             For J = 0 To uppbnd
-                                CopyPYresponse(p1(J), uliti.ths(Node_).PYResponsesP(J))
-                                CopyPYresponse(r1(J), uliti.ths(Node_).PYResponsesR(J))
+                                PileResultCopier.CopyPYresponse(p1(J), uliti.ths(Node_).PYResponsesP(J))
+                                PileResultCopier.CopyPYresponse(r1(J), uliti.ths(Node_).PYResponsesR(J))
                             Next
                             Return IAT
                         Else
                             For J = 0 To uppbnd
-                                CopyPYresponse(p1(J), uliti.ths(Node_).PYResponsesP(J))
-                                CopyPYresponse(r1(J), uliti.ths(Node_).PYResponsesR(J))
+                                PileResultCopier.CopyPYresponse(p1(J), uliti.ths(Node_).PYResponsesP(J))
+                                PileResultCopier.CopyPYresponse(r1(J), uliti.ths(Node_).PYResponsesR(J))
                             Next
                             If DIFFAT2 > S1 Then
                                 DownDrag += INC

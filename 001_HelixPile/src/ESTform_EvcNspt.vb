@@ -22,12 +22,12 @@ Public Class ESTform_EvcNspt
 
         InitFormLocale()
 
-        InfoLabel.Text = GeneralInfo.CurrentUnitLunghezza
+        InfoLabel.Text = MOD_3D_Project.GeneralInfo.CurrentUnitLunghezza
 
-        CorrelationPicker.YAxisTitle = CorrelationPicker.YAxisTitle & My.Resources.str49 & GeneralInfo.CurrentUnitLunghezza & ")"
+        CorrelationPicker.YAxisTitle = CorrelationPicker.YAxisTitle & My.Resources.str49 & MOD_3D_Project.GeneralInfo.CurrentUnitLunghezza & ")"
 
         Try
-            Call UpdateSelector(GeneralInfo.UnitSystem)
+            Call UpdateSelector(MOD_3D_Project.GeneralInfo.UnitSystem)
         Catch ex As Exception
         End Try
         Try
@@ -68,11 +68,11 @@ Public Class ESTform_EvcNspt
             For i = 0 To cnt
                 MyN(i) = i
                 Dim E As Double = i
-                MyEnl(i) = Soil_EST_E_RandolphNSPT(E, nPoisson, a)
-                MyED_49(i) = Soil_EST_E_DApollonia1970(E, a)
-                MyED_89_2(i) = Soil_EST_E_BowlesSandGravel1(E, a)
-                MyED_89_1(i) = Soil_EST_E_BowlesSandGravel2(E, a)
-                MyESi(i) = Soil_EST_E_BowlesSiltySand(E, a)
+                MyEnl(i) = EarthPressure.Soil_EST_E_RandolphNSPT(E, nPoisson, a)
+                MyED_49(i) = EarthPressure.Soil_EST_E_DApollonia1970(E, a)
+                MyED_89_2(i) = EarthPressure.Soil_EST_E_BowlesSandGravel1(E, a)
+                MyED_89_1(i) = EarthPressure.Soil_EST_E_BowlesSandGravel2(E, a)
+                MyESi(i) = EarthPressure.Soil_EST_E_BowlesSiltySand(E, a)
             Next i
 
             Dim MyCurve As String
@@ -188,7 +188,7 @@ Public Class ESTform_EvcNspt
 
     Private Sub TXT_Validating(sender As Object, e As CancelEventArgs) Handles EvcTextBox.Validating, NsptTextBox.Validating
         Try
-            ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
             If CDbl(sender.Text) < 0 Then Throw New Exception(My.Resources.str51)
         Catch ex As Exception
             e.Cancel = False

@@ -25,21 +25,21 @@ Public Class ESTform_TiebackBond
         ' Add any initialization after the InitializeComponent() call.
         InitFormLocale()
 
-        PlUnitLabel.Text = GeneralInfo.m
-        QsUnitLabel.Text = GeneralInfo.q
-        CorrelationPicker.XAxisTitle &= " " & GeneralInfo.m & " "
-        CorrelationPicker.YAxisTitle &= " " & GeneralInfo.q & " "
+        PlUnitLabel.Text = MOD_3D_Project.GeneralInfo.m
+        QsUnitLabel.Text = MOD_3D_Project.GeneralInfo.q
+        CorrelationPicker.XAxisTitle &= " " & MOD_3D_Project.GeneralInfo.m & " "
+        CorrelationPicker.YAxisTitle &= " " & MOD_3D_Project.GeneralInfo.q & " "
 
         If UseOnlyBustamanteB = False And UseOnlyXP94 = False Then
             Try
-                UpdateSelector(GeneralInfo.UnitSystem)
+                UpdateSelector(MOD_3D_Project.GeneralInfo.UnitSystem)
             Catch ex As Exception
 
             End Try
         End If
 
         If IncludeBustamanteB And UseOnlyXP94 = False Then
-            UpdateSelectorBustamante(GeneralInfo.UnitSystem)
+            UpdateSelectorBustamante(MOD_3D_Project.GeneralInfo.UnitSystem)
 
             If UseOnlyBustamanteB Then
                 Dim txt As String
@@ -70,7 +70,7 @@ Public Class ESTform_TiebackBond
 
         If UseOnlyXP94 Then
 
-            UpdateSelectorXP_94(GeneralInfo.UnitSystem, True)
+            UpdateSelectorXP_94(MOD_3D_Project.GeneralInfo.UnitSystem, True)
 
             Dim txt As String
 
@@ -139,12 +139,12 @@ Public Class ESTform_TiebackBond
 
             For MyIndex = 0 To freq
                 X(MyIndex) = Math.Round(MyIndex * 16 * FF, 2)
-                Y(MyIndex) = Soil_EST_BondPL_FHWA2003(X(MyIndex), i)
-                y01(MyIndex) = Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 1)
-                y05(MyIndex) = Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 2)
-                y1(MyIndex) = Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 3)
-                y5(MyIndex) = Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 4)
-                y10(MyIndex) = Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 5)
+                Y(MyIndex) = EarthPressure.Soil_EST_BondPL_FHWA2003(X(MyIndex), i)
+                y01(MyIndex) = EarthPressure.Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 1)
+                y05(MyIndex) = EarthPressure.Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 2)
+                y1(MyIndex) = EarthPressure.Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 3)
+                y5(MyIndex) = EarthPressure.Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 4)
+                y10(MyIndex) = EarthPressure.Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 5)
 
             Next
 
@@ -171,7 +171,7 @@ Public Class ESTform_TiebackBond
 
             For MyIndex = 0 To 38
                 X(MyIndex) = Math.Round((1 + MyIndex * 16) * FF, UnitSystems(i - 1).Decimals)
-                y15(MyIndex) = Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 6)
+                y15(MyIndex) = EarthPressure.Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 6)
             Next
 
             CurveName = "<E64T16 , Cemented"  'We add a curve
@@ -182,7 +182,7 @@ Public Class ESTform_TiebackBond
             ReDim y02(42)
             For MyIndex = 0 To 42
                 X(MyIndex) = Math.Round((1 + MyIndex * 16) * FF, UnitSystems(i - 1).Decimals)
-                y02(MyIndex) = Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 7)
+                y02(MyIndex) = EarthPressure.Soil_EST_BondPL_FranceProject62(X(MyIndex), i, 7)
             Next
 
             CurveName = ">E90T16. Cemented"  'We add a curve
@@ -222,8 +222,8 @@ Public Class ESTform_TiebackBond
             For MyIndex = 0 To freq
                 X(MyIndex) = Math.Round(MyIndex * 16 * FF, 2)
                 Y(MyIndex) = X(MyIndex)
-                Y1(MyIndex) = Soil_EST_BondPL_Bustamante(X(MyIndex), i, 1)
-                Y2(MyIndex) = Soil_EST_BondPL_Bustamante(X(MyIndex), i, 2)
+                Y1(MyIndex) = EarthPressure.Soil_EST_BondPL_Bustamante(X(MyIndex), i, 1)
+                Y2(MyIndex) = EarthPressure.Soil_EST_BondPL_Bustamante(X(MyIndex), i, 2)
 
 
             Next
@@ -234,8 +234,8 @@ Public Class ESTform_TiebackBond
             ReDim Y4(70)
 
             For MyIndex = 0 To 70
-                Y3(MyIndex) = Soil_EST_BondPL_Bustamante(X(MyIndex), i, 3) 'CALCARE
-                Y4(MyIndex) = Soil_EST_BondPL_Bustamante(X(MyIndex), i, 4)
+                Y3(MyIndex) = EarthPressure.Soil_EST_BondPL_Bustamante(X(MyIndex), i, 3) 'CALCARE
+                Y4(MyIndex) = EarthPressure.Soil_EST_BondPL_Bustamante(X(MyIndex), i, 4)
             Next
 
             Dim freqZ As Integer = 364
@@ -244,8 +244,8 @@ Public Class ESTform_TiebackBond
             ReDim z2(freqZ)
             For MyIndex = 0 To freqZ
                 Z(MyIndex) = Math.Round(MyIndex * 16 * FF, 2)
-                z1(MyIndex) = Soil_EST_BondPL_Bustamante(Z(MyIndex), i, 5)
-                z2(MyIndex) = Soil_EST_BondPL_Bustamante(Z(MyIndex), i, 6)
+                z1(MyIndex) = EarthPressure.Soil_EST_BondPL_Bustamante(Z(MyIndex), i, 5)
+                z2(MyIndex) = EarthPressure.Soil_EST_BondPL_Bustamante(Z(MyIndex), i, 6)
 
 
             Next
@@ -256,8 +256,8 @@ Public Class ESTform_TiebackBond
             Dim w2(freqW) As Double
             For MyIndex = 0 To freqW
                 w(MyIndex) = Math.Round(MyIndex * 16 * FF, 2)
-                w1(MyIndex) = Soil_EST_BondPL_Bustamante(w(MyIndex), i, 7)
-                w2(MyIndex) = Soil_EST_BondPL_Bustamante(w(MyIndex), i, 8)
+                w1(MyIndex) = EarthPressure.Soil_EST_BondPL_Bustamante(w(MyIndex), i, 7)
+                w2(MyIndex) = EarthPressure.Soil_EST_BondPL_Bustamante(w(MyIndex), i, 8)
 
 
             Next
@@ -315,8 +315,8 @@ Public Class ESTform_TiebackBond
 
             For MyIndex = 0 To freq
                 X(MyIndex) = Math.Round(MyIndex * 16 * FF, 2)
-                Y(MyIndex) = Soil_EST_BondPL_FHWA2003(X(MyIndex), i)
-                y5(MyIndex) = Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 2)
+                Y(MyIndex) = EarthPressure.Soil_EST_BondPL_FHWA2003(X(MyIndex), i)
+                y5(MyIndex) = EarthPressure.Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 2)
 
 
             Next
@@ -335,7 +335,7 @@ Public Class ESTform_TiebackBond
 
             For MyIndex = 0 To 81
                 X(MyIndex) = Math.Round(MyIndex * 16 * FF, UnitSystems(i - 1).Decimals)
-                y0(MyIndex) = Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 1)
+                y0(MyIndex) = EarthPressure.Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 1)
             Next
 
             CurveName = "kP>0.1MPa"  'We add a curve
@@ -349,8 +349,8 @@ Public Class ESTform_TiebackBond
 
             For MyIndex = 0 To 38
                 X(MyIndex) = Math.Round(MyIndex * 16 * FF, UnitSystems(i - 1).Decimals)
-                c(MyIndex) = Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 3)
-                f(MyIndex) = Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 6)
+                c(MyIndex) = EarthPressure.Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 3)
+                f(MyIndex) = EarthPressure.Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 6)
 
             Next
             CurveName = "Ra>30°"  'We add a curve
@@ -363,8 +363,8 @@ Public Class ESTform_TiebackBond
 
             For MyIndex = 0 To 75
                 X(MyIndex) = Math.Round(MyIndex * 16 * FF, UnitSystems(i - 1).Decimals)
-                X1(MyIndex) = Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 4)
-                y1(MyIndex) = Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 5)
+                X1(MyIndex) = EarthPressure.Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 4)
+                y1(MyIndex) = EarthPressure.Soil_EST_BondPL_Xp_P_94_240(X(MyIndex), i, 5)
             Next
             CurveName = "Ra<30°, rock"  'We add a curve
             CorrelationPicker.addCurve(New correlationControl.GraphCurve(CurveName, Color.DarkBlue, X, X1))
@@ -440,7 +440,7 @@ Public Class ESTform_TiebackBond
         Dim TXTPL As String = sender.Text
         Try
             MyPL = CDbl(TXTPL)
-            InterpolateValuesFromCorrelationControl(CorrelationPicker, MyPL, MyQS, QsTextBox, 3)
+            UnitConversions.InterpolateValuesFromCorrelationControl(CorrelationPicker, MyPL, MyQS, QsTextBox, 3)
         Catch exp As Exception
         End Try
     End Sub
@@ -454,7 +454,7 @@ Public Class ESTform_TiebackBond
 
             Try
                 MyPL = CDbl(TXTDFK)
-                InterpolateValuesFromCorrelationControl(CorrelationPicker, MyPL, MyQS, QsTextBox, 3)
+                UnitConversions.InterpolateValuesFromCorrelationControl(CorrelationPicker, MyPL, MyQS, QsTextBox, 3)
             Catch exp As Exception
             End Try
         End If
@@ -474,7 +474,7 @@ Public Class ESTform_TiebackBond
     Private Sub TXTqs_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles QsTextBox.Validating, PlTextBox.Validating
 
         Try
-            ValidateNumber(sender)
+            UnitConversions.ValidateNumber(sender)
             If CDbl(sender.Text) < 0 Then Throw New Exception("Positive value required.")
         Catch exp As Exception
             e.Cancel = True

@@ -96,7 +96,7 @@ Public Class FEM3D_Model_properties
     End Sub
 
     Public Function GetUnitSystemCode()
-        If Project3D.GeneralInfo.UnitSystem = 1 Then
+        If MOD_3D_Project.Project3D.GeneralInfo.UnitSystem = 1 Then
             GetUnitSystemCode = 20
         Else
             GetUnitSystemCode = 2
@@ -176,7 +176,7 @@ Public Class FEM3D_Model_properties
 
         If legacyDataToAdjust = True Then
             UseMinimumCohesion = 1
-            Select Case Project3D.GeneralInfo.UnitSystem
+            Select Case MOD_3D_Project.Project3D.GeneralInfo.UnitSystem
                 Case 1
                     MinCohesion = 195
                 Case Else

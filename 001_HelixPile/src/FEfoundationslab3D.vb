@@ -468,8 +468,8 @@ Public Class FEfoundationslab3D
         PileCapResults.Dy.Clear()
         PileCapResults.Dz.Clear()
         Dim debug As Boolean = debugLateralAnalysis
-        WaitFileToOpen(tclsaveDir & "dispPilegroupFEM" & pilegroupid & "stg" & stg & ".txt", 0.1, 1.5)
-        WaitIfFileExists(tclsaveDir & "dispPilegroupFEM" & pilegroupid & "stg" & stg & ".txt", 0.1, 1.5)
+        ModMain.WaitFileToOpen(tclsaveDir & "dispPilegroupFEM" & pilegroupid & "stg" & stg & ".txt", 0.1, 1.5)
+        ModMain.WaitIfFileExists(tclsaveDir & "dispPilegroupFEM" & pilegroupid & "stg" & stg & ".txt", 0.1, 1.5)
         Dim fname As String = tclsaveDir & "dispPilegroupFEM" & pilegroupid & "stg" & stg & ".txt"
         Dim file_reader As New System.IO.StreamReader(fname)
         Dim i As Integer = 0
@@ -480,15 +480,15 @@ Public Class FEfoundationslab3D
             ' Only the first three columns (the translations) are read from each nodeDisp line
             ' and converted with ConvLD. Line order follows the node ids, so Dx(i) belongs to
             ' slabnodes(i).
-            PileCapResults.Dx.Add(CDbl(SplitLine(0)) * GeneralInfo().ConvLD)
-            PileCapResults.Dy.Add(CDbl(SplitLine(1)) * GeneralInfo().ConvLD)
-            PileCapResults.Dz.Add(CDbl(SplitLine(2)) * GeneralInfo().ConvLD)
+            PileCapResults.Dx.Add(CDbl(SplitLine(0)) * MOD_3D_Project.GeneralInfo().ConvLD)
+            PileCapResults.Dy.Add(CDbl(SplitLine(1)) * MOD_3D_Project.GeneralInfo().ConvLD)
+            PileCapResults.Dz.Add(CDbl(SplitLine(2)) * MOD_3D_Project.GeneralInfo().ConvLD)
             i = i + 1
         End While
         file_reader.Dispose()
         PileCapResults.getDuMinMax()
-        WaitFileToOpen(tclsaveDir & "stressPilegroupFEM" & pilegroupid & "stg" & stg & ".txt", 0.1, 1.5)
-        WaitIfFileExists(tclsaveDir & "stressPilegroupFEM" & pilegroupid & "stg" & stg & ".txt", 0.1, 1.5)
+        ModMain.WaitFileToOpen(tclsaveDir & "stressPilegroupFEM" & pilegroupid & "stg" & stg & ".txt", 0.1, 1.5)
+        ModMain.WaitIfFileExists(tclsaveDir & "stressPilegroupFEM" & pilegroupid & "stg" & stg & ".txt", 0.1, 1.5)
         fname = tclsaveDir & "stressPilegroupFEM" & pilegroupid & "stg" & stg & ".txt"
         file_reader = New System.IO.StreamReader(fname)
         i = 0
@@ -539,11 +539,11 @@ Public Class FEfoundationslab3D
         PileCapResults.SmoothingStresses(slabnodes, slabElements)
         PileCapResults.getStressMinMax()
         ' Import output from push over pile groups
-        If DesignSections(nDesignSection).Stages(stg).HelicalSettings.LateralAssume.AnalysisType = eLateralAnalysisType.PUSHOVER Then
+        If MOD_3D_Project.DesignSections(nDesignSection).Stages(stg).HelicalSettings.LateralAssume.AnalysisType = eLateralAnalysisType.PUSHOVER Then
             ' Import output from push over pile groups (as a result of the piles constructed and initiated reactions) 'list of list    first list (pile groups) second point of few lists containing the unbalanced forces for each pile and for each pushover step
-            WaitFileToOpen(tclsaveDir & "PushOverOut.out", 0.1, 1.5)
-            WaitIfFileExists(tclsaveDir & "PushOverOut.out", 0.1, 1.5)
-            getPushoverFYpilegroup(tclsaveDir, PileCapResults, 0)
+            ModMain.WaitFileToOpen(tclsaveDir & "PushOverOut.out", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclsaveDir & "PushOverOut.out", 0.1, 1.5)
+            AnalysisFileIO.getPushoverFYpilegroup(tclsaveDir, PileCapResults, 0)
         End If
     End Sub
     Public Sub updateGraphics(ByRef ShowResults As Boolean, ByRef stg As Integer)

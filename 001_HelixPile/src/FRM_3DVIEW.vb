@@ -27,11 +27,11 @@ Public Class FRM_3DVIEW
         Viewport.MakeCurrent()
         BoldFont3D.load14Font()
         loadtexture(2, ay & "\Resources\s.BMP")
-        Dim stagesize = Project3D.DesignSections(SelectedLoadCase).GetNumberOfStages
+        Dim stagesize = CountryLookup.Project3D.DesignSections(SelectedLoadCase).GetNumberOfStages
         For js = 1 To stagesize
             StageTabs.TabPages.Add("Stage " & js)
         Next
-        StageTabs.SelectedIndex = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+        StageTabs.SelectedIndex = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
         update3DGraphics()
     End Sub
     Sub New(ByVal tarx As Double, ByVal tary As Double, ByVal tarz As Double)
@@ -41,11 +41,11 @@ Public Class FRM_3DVIEW
         Viewport.MakeCurrent()
         BoldFont3D.load14Font()
         loadtexture(2, ay & "\Resources\BG.BMP")
-        Dim stagesize = Project3D.DesignSections(SelectedLoadCase).GetNumberOfStages
+        Dim stagesize = CountryLookup.Project3D.DesignSections(SelectedLoadCase).GetNumberOfStages
         For js = 1 To stagesize
             StageTabs.TabPages.Add("Stagedsa " & js)
         Next
-        StageTabs.SelectedIndex = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+        StageTabs.SelectedIndex = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
         tarPos.x = tarx + 195
         tarPos.y = tary - 195
         tarPos.z = tarz + 195
@@ -62,10 +62,10 @@ Public Class FRM_3DVIEW
                 Exit Sub
             End If
 
-            currentStage = Math.Min(newstageindex, Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1)
+            currentStage = Math.Min(newstageindex, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1)
 
 
-            Project3D.DesignSections(SelectedLoadCase).CurrentStage = currentStage
+            CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage = currentStage
             update3DGraphics()
         Catch ex As Exception
 
@@ -73,11 +73,11 @@ Public Class FRM_3DVIEW
 
     End Sub
     Private Sub glcontrol1_Paint(sender As Object, e As PaintEventArgs) Handles Viewport.Paint
-        If StageTabs.SelectedIndex <> Project3D.DesignSections(SelectedLoadCase).CurrentStage Then
-            StageTabs.SelectedIndex = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+        If StageTabs.SelectedIndex <> CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage Then
+            StageTabs.SelectedIndex = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
         End If
 
-        Dim reqtabs = Project3D.DesignSections(SelectedLoadCase).GetNumberOfStages + 1
+        Dim reqtabs = CountryLookup.Project3D.DesignSections(SelectedLoadCase).GetNumberOfStages + 1
         Dim currentTabsCount = StageTabs.TabPages.Count
 
         If reqtabs > StageTabs.TabPages.Count Then
@@ -96,18 +96,18 @@ Public Class FRM_3DVIEW
     End Sub
     Sub render3Dgraphics()
         Dim currentds As Integer = SelectedLoadCase
-        currentStage = Math.Max(0, Math.Min(currentStage, Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
+        currentStage = Math.Max(0, Math.Min(currentStage, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
 
         Viewport.MakeCurrent()
         GL.ClearColor(Color.White)
         drawbackground()
 
-        If Project3D.DesignSections(currentds).DeepFNDanalysisMode = 0 Then
+        If CountryLookup.Project3D.DesignSections(currentds).DeepFNDanalysisMode = 0 Then
             Dim clear As Boolean = False
             renderSinglePile(currentds, clear)
-        ElseIf Project3D.DesignSections(currentds).DeepFNDanalysisMode = 1 Then
+        ElseIf CountryLookup.Project3D.DesignSections(currentds).DeepFNDanalysisMode = 1 Then
             renderPileCapMode(currentds)
-        ElseIf Project3D.DesignSections(currentds).DeepFNDanalysisMode = 2 Then
+        ElseIf CountryLookup.Project3D.DesignSections(currentds).DeepFNDanalysisMode = 2 Then
             renderBridgeMode(currentds)
         End If
         OpenTK.Graphics.GraphicsContext.CurrentContext.SwapInterval = -1
@@ -149,8 +149,8 @@ Public Class FRM_3DVIEW
     End Sub
     Sub renderSinglePile(ByRef currentds As Integer, ByRef clear As Boolean)
         Dim show2Dresults As Boolean = False
-        If Project3D.DesignSections(currentds).ModelType = 1 And IsNothing(Project3D.DesignSections(currentds).FemModel) = False Then
-            If Project3D.DesignSections(currentds).FemModel.CurrentStage <> 0 Then
+        If CountryLookup.Project3D.DesignSections(currentds).ModelType = 1 And IsNothing(CountryLookup.Project3D.DesignSections(currentds).FemModel) = False Then
+            If CountryLookup.Project3D.DesignSections(currentds).FemModel.CurrentStage <> 0 Then
                 show2Dresults = True
             End If
 
@@ -169,9 +169,9 @@ Public Class FRM_3DVIEW
                 GL.EnableClientState(ArrayCap.VertexArray)
                 GL.EnableClientState(ArrayCap.ColorArray)
 
-                If Not IsNothing(Project3D.DesignSections(currentds).FemModel) Then
+                If Not IsNothing(CountryLookup.Project3D.DesignSections(currentds).FemModel) Then
 
-                    Select Case Project3D.DesignSections(currentds).FemModel.CurrentStage
+                    Select Case CountryLookup.Project3D.DesignSections(currentds).FemModel.CurrentStage
                         Case 1
                             Project3D.DesignSections(currentds).FemModel.render3DFEMmesh(currentStage)
 
@@ -201,12 +201,12 @@ Public Class FRM_3DVIEW
                 GL.EnableClientState(ArrayCap.VertexArray)
                 GL.EnableClientState(ArrayCap.ColorArray)
 
-                Project3D.DesignSections(currentds).Anchors3(0).renderGraphics3D()
-                If Project3D.DesignSections(currentds).ModelType = 1 And Project3D.DesignSections(currentds).UseModelCheck = True Then
-                    Project3D.DesignSections(currentds).Anchors3(0).renderSoilFemGraphics(currentds)
+                CountryLookup.Project3D.DesignSections(currentds).Anchors3(0).renderGraphics3D()
+                If CountryLookup.Project3D.DesignSections(currentds).ModelType = 1 And CountryLookup.Project3D.DesignSections(currentds).UseModelCheck = True Then
+                    CountryLookup.Project3D.DesignSections(currentds).Anchors3(0).renderSoilFemGraphics(currentds)
                 End If
-                If Project3D.DesignSections(currentds).ModelType = 0 Or Project3D.DesignSections(currentds).IsCalculated = False Then
-                    renderSoilLayers(Project3D.DesignSections(currentds).ProjectInfo.Left, Project3D.DesignSections(currentds).ProjectInfo.Right, Project3D.DesignSections(currentds).ProjectInfo.Left, Project3D.DesignSections(currentds).ProjectInfo.Right)
+                If CountryLookup.Project3D.DesignSections(currentds).ModelType = 0 Or CountryLookup.Project3D.DesignSections(currentds).IsCalculated = False Then
+                    renderSoilLayers(CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Left, CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Right, CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Left, CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Right)
                 End If
 
 
@@ -221,8 +221,8 @@ Public Class FRM_3DVIEW
 
         Dim show2Dresults As Boolean = False
 
-        If Project3D.DesignSections(currentds).ModelType = 1 And IsNothing(Project3D.DesignSections(currentds).FemModel) = False Then
-            If Project3D.DesignSections(currentds).FemModel.CurrentStage <> 0 Then
+        If CountryLookup.Project3D.DesignSections(currentds).ModelType = 1 And IsNothing(CountryLookup.Project3D.DesignSections(currentds).FemModel) = False Then
+            If CountryLookup.Project3D.DesignSections(currentds).FemModel.CurrentStage <> 0 Then
                 show2Dresults = True
             End If
 
@@ -243,9 +243,9 @@ Public Class FRM_3DVIEW
 
 
 
-                If Not IsNothing(Project3D.DesignSections(currentds).FemModel) Then
+                If Not IsNothing(CountryLookup.Project3D.DesignSections(currentds).FemModel) Then
 
-                    Select Case Project3D.DesignSections(currentds).FemModel.CurrentStage
+                    Select Case CountryLookup.Project3D.DesignSections(currentds).FemModel.CurrentStage
                         Case 1
                             Project3D.DesignSections(currentds).FemModel.render3DFEMmesh(currentStage)
                         Case 2
@@ -269,8 +269,8 @@ Public Class FRM_3DVIEW
                 GL.DisableClientState(ArrayCap.ColorArray)
             End If
         Else
-            If Project3D.DesignSections(currentds).Footings.Count > 0 Then
-                For ifoot = 0 To Project3D.DesignSections(currentds).Footings.Count - 1
+            If CountryLookup.Project3D.DesignSections(currentds).Footings.Count > 0 Then
+                For ifoot = 0 To CountryLookup.Project3D.DesignSections(currentds).Footings.Count - 1
                 renderFooting(currentds, ifoot, False)
                 Next
             End If
@@ -288,7 +288,7 @@ Public Class FRM_3DVIEW
             Try
                 Dim scalocal = 0.05 * pileFooting.Piles(jpile).pile.oen.Li(pileFooting.Piles(jpile).pile.oen.Li.Count - 1).Lf
 
-                renderPlotMQdxNonFEM(pileFooting.Piles(jpile).pile.record.Forces(currentStage).X, pileFooting.Piles(jpile).pile.record.Forces(currentStage).Y, pileFooting.Piles(jpile).pile.record.Forces(currentStage).Z, pileFooting.Piles(jpile).pile.record.Forces(currentStage), scalocal, MemberFlags, Project3D.DesignSections(currentds).PileCapResults)
+                renderPlotMQdxNonFEM(pileFooting.Piles(jpile).pile.record.Forces(currentStage).X, pileFooting.Piles(jpile).pile.record.Forces(currentStage).Y, pileFooting.Piles(jpile).pile.record.Forces(currentStage).Z, pileFooting.Piles(jpile).pile.record.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentds).PileCapResults)
             Catch ex As Exception
 
             End Try
@@ -337,8 +337,8 @@ Public Class FRM_3DVIEW
 
         renderBridge(currentds, 1.0)
 
-        If Project3D.DesignSections(currentds).Footings.Count > 0 Then
-            For ifoot = 0 To Project3D.DesignSections(currentds).Footings.Count - 1
+        If CountryLookup.Project3D.DesignSections(currentds).Footings.Count > 0 Then
+            For ifoot = 0 To CountryLookup.Project3D.DesignSections(currentds).Footings.Count - 1
                 renderFooting(currentds, ifoot, False)
             Next
         End If
@@ -355,7 +355,7 @@ Public Class FRM_3DVIEW
             GL.EnableClientState(ArrayCap.VertexArray)
             GL.EnableClientState(ArrayCap.ColorArray)
 
-            Project3D.DesignSections(currentds).Bridge.ofr.RenderBridge(tarPos, currentds, currentStage)
+            CountryLookup.Project3D.DesignSections(currentds).Bridge.ofr.RenderBridge(tarPos, currentds, currentStage)
 
             GL.DisableClientState(ArrayCap.VertexArray)
             GL.DisableClientState(ArrayCap.ColorArray)
@@ -365,7 +365,7 @@ Public Class FRM_3DVIEW
     End Sub
     Sub renderFooting(ByRef currentDS As Integer, ByRef ifoot As Integer, ByRef clear As Boolean)
 
-        currentfooting = Project3D.DesignSections(currentDS).Footings(ifoot)
+        currentfooting = CountryLookup.Project3D.DesignSections(currentDS).Footings(ifoot)
 
         GL.LineWidth(0)
         GL.PolygonOffset(0, 0)
@@ -382,9 +382,9 @@ Public Class FRM_3DVIEW
 
             currentfooting.renderpilegraphics()
             GL.PolygonOffset(0, 0)
-            If currentfooting.PileSprings.Count > 0 And Project3D.DesignSections(currentDS).IsCalculated = True Then
+            If currentfooting.PileSprings.Count > 0 And CountryLookup.Project3D.DesignSections(currentDS).IsCalculated = True Then
 
-                Select Case Project3D.DesignSections(currentDS).DeepFNDanalysisMode
+                Select Case CountryLookup.Project3D.DesignSections(currentDS).DeepFNDanalysisMode
                     Case 1
 
 
@@ -421,7 +421,7 @@ Public Class FRM_3DVIEW
 
             End If
 
-            If Project3D.DesignSections(currentDS).ModelType = 0 Or Project3D.DesignSections(currentDS).IsCalculated = False Then
+            If CountryLookup.Project3D.DesignSections(currentDS).ModelType = 0 Or CountryLookup.Project3D.DesignSections(currentDS).IsCalculated = False Then
                 renderSoilLayers()
             End If
 
@@ -446,19 +446,19 @@ Public Class FRM_3DVIEW
 
         Dim resultheadingname As String
 
-        If ActiveLayer > 0 And Project3D.DesignSections(currentds).IsCalculated Then
+        If ActiveLayer > 0 And CountryLookup.Project3D.DesignSections(currentds).IsCalculated Then
 
             Dim footresultsCoordinationNo = New FeModelImporter(0.0, 0)
 
 
-            resultheadingname = currentfooting.ShellCoordinators(currentStage).getDesctiption(footresultsCoordinationNo.DeepfndTodEEPEXslabresults(ActiveLayer), Project3D)
+            resultheadingname = currentfooting.ShellCoordinators(currentStage).getDesctiption(footresultsCoordinationNo.DeepfndTodEEPEXslabresults(ActiveLayer), CountryLookup.Project3D)
 
             bar3D = New colorbarGraphics3d(BoldFont3D, resultheadingname, currentfooting.ShellCoordinators(currentStage).getminValue(footresultsCoordinationNo.DeepfndTodEEPEXslabresults(ActiveLayer)), currentfooting.ShellCoordinators(currentStage).getmaxValue(footresultsCoordinationNo.DeepfndTodEEPEXslabresults(ActiveLayer)), 69 / 100 * Viewport.Width, 69 / 100 * Viewport.Width, 364, 373)
             bar3D.renderColorbar()
 
         End If
-        If Project3D.DesignSections(currentds).ModelType = 1 Then
-            If SelectedNode > -1 And Project3D.DesignSections(currentds).IsCalculated = True Then
+        If CountryLookup.Project3D.DesignSections(currentds).ModelType = 1 Then
+            If SelectedNode > -1 And CountryLookup.Project3D.DesignSections(currentds).IsCalculated = True Then
 
                 bar3D = New colorbarGraphics3d(BoldFont3D, currentfooting.DeformModels(currentStage).getDesctiption, currentfooting.DeformModels(currentStage).getminValue, currentfooting.DeformModels(currentStage).getmaxValue, 69 / 100 * Viewport.Width, 69 / 100 * Viewport.Width, 364, 373)
                 bar3D.renderColorbar()
@@ -468,11 +468,11 @@ Public Class FRM_3DVIEW
 
         GL.Enable(EnableCap.Texture2D)
         currentfooting.drawLoadTextGraphics(Viewport, tarPos, target)
-        If ActiveLayer > 0 And Project3D.DesignSections(currentds).IsCalculated = True Then
+        If ActiveLayer > 0 And CountryLookup.Project3D.DesignSections(currentds).IsCalculated = True Then
             bar3D.rendertext()
 
         End If
-        If Project3D.DesignSections(currentds).ModelType = 1 And SelectedNode > -1 And Project3D.DesignSections(currentds).IsCalculated = True Then
+        If CountryLookup.Project3D.DesignSections(currentds).ModelType = 1 And SelectedNode > -1 And CountryLookup.Project3D.DesignSections(currentds).IsCalculated = True Then
             bar3D.rendertext()
         End If
 
@@ -482,7 +482,7 @@ Public Class FRM_3DVIEW
     Sub update3DGraphics()
         Dim currentds As Integer = SelectedLoadCase
 
-        Select Case Project3D.DesignSections(currentds).DeepFNDanalysisMode
+        Select Case CountryLookup.Project3D.DesignSections(currentds).DeepFNDanalysisMode
             Case 0
                 update3DsinglepileMode()
             Case 1
@@ -500,12 +500,12 @@ Public Class FRM_3DVIEW
         Dim deformscale As Double
 
 
-        If Project3D.DesignSections(currentds).ModelType = 1 And Project3D.DesignSections(currentds).IsCalculated = True Then
+        If CountryLookup.Project3D.DesignSections(currentds).ModelType = 1 And CountryLookup.Project3D.DesignSections(currentds).IsCalculated = True Then
 
 
-            If GroupFlag And Project3D.DesignSections(currentds).IsCalculated Then
+            If GroupFlag And CountryLookup.Project3D.DesignSections(currentds).IsCalculated Then
             End If
-            Select Case Project3D.DesignSections(currentds).FemModel.CurrentStage
+            Select Case CountryLookup.Project3D.DesignSections(currentds).FemModel.CurrentStage
                 Case 1
                     Project3D.DesignSections(currentds).FemModel.update3DFEMmesh(stageLocal)
 
@@ -518,18 +518,18 @@ Public Class FRM_3DVIEW
         Else
 
 
-            Dim isDeformed = GroupFlag And Project3D.DesignSections(currentds).IsCalculated
+            Dim isDeformed = GroupFlag And CountryLookup.Project3D.DesignSections(currentds).IsCalculated
             If isDeformed Then
 
-                deformscale = Project3D.DesignSections(currentds).ModelScale * 16 * Project3D.DesignSections(currentds).Anchors3(0).getDispScale(stageLocal)
+                deformscale = CountryLookup.Project3D.DesignSections(currentds).ModelScale * 16 * CountryLookup.Project3D.DesignSections(currentds).Anchors3(0).getDispScale(stageLocal)
             End If
 
 
             If Not isDeformed Then
 
-                Project3D.DesignSections(currentds).Anchors3(0).updateGraphics3D(0, 0, 0, 0)
+                CountryLookup.Project3D.DesignSections(currentds).Anchors3(0).updateGraphics3D(0, 0, 0, 0)
             Else
-                Project3D.DesignSections(currentds).Anchors3(0).updateGraphics3Ddeformed(0, 0, 0, deformscale, stageLocal)
+                CountryLookup.Project3D.DesignSections(currentds).Anchors3(0).updateGraphics3Ddeformed(0, 0, 0, deformscale, stageLocal)
 
             End If
 
@@ -544,12 +544,12 @@ Public Class FRM_3DVIEW
 
         Dim deformscale As Double
 
-        If Project3D.DesignSections(currentds).ModelType = 1 And Project3D.DesignSections(currentds).IsCalculated = True Then
+        If CountryLookup.Project3D.DesignSections(currentds).ModelType = 1 And CountryLookup.Project3D.DesignSections(currentds).IsCalculated = True Then
 
 
-            If GroupFlag And Project3D.DesignSections(currentds).IsCalculated Then
+            If GroupFlag And CountryLookup.Project3D.DesignSections(currentds).IsCalculated Then
             End If
-            Select Case Project3D.DesignSections(currentds).FemModel.CurrentStage
+            Select Case CountryLookup.Project3D.DesignSections(currentds).FemModel.CurrentStage
                 Case 1
                     Project3D.DesignSections(currentds).FemModel.update3DFEMmesh(stageLocal)
 
@@ -559,13 +559,13 @@ Public Class FRM_3DVIEW
                         Project3D.DesignSections(currentds).FemModel.update3DFEMpost(stageLocal)
                     End If
             End Select
-        ElseIf Project3D.DesignSections(currentds).Footings.Count > 0 Then
+        ElseIf CountryLookup.Project3D.DesignSections(currentds).Footings.Count > 0 Then
 
 
-            For ifoot = 0 To Project3D.DesignSections(currentds).Footings.Count - 1
+            For ifoot = 0 To CountryLookup.Project3D.DesignSections(currentds).Footings.Count - 1
 
 
-                currentfooting = Project3D.DesignSections(currentds).Footings(ifoot)
+                currentfooting = CountryLookup.Project3D.DesignSections(currentds).Footings(ifoot)
                 Dim pathptsX(), pathptsY() As Double
                 currentfooting.GeneratePathPTS(pathptsX, pathptsY, True, False)
                 Dim pathXmin1, pathXmin2, pathXmax1, pathXmax2 As Double
@@ -579,10 +579,10 @@ Public Class FRM_3DVIEW
 
                 Dim slabLengthx As Double = Math.Max(Math.Abs(pathXmin1 - pathXmax1), Math.Abs(pathXmin2 - pathXmax2))
 
-                Dim isDeformed = GroupFlag And Project3D.DesignSections(currentds).IsCalculated
+                Dim isDeformed = GroupFlag And CountryLookup.Project3D.DesignSections(currentds).IsCalculated
 
                 If GroupFlag Then
-                    deformscale = Project3D.DesignSections(currentds).ModelScale * 16 * slabLengthx * currentfooting.PileSprings(stageLocal).getDeformScale
+                    deformscale = CountryLookup.Project3D.DesignSections(currentds).ModelScale * 16 * slabLengthx * currentfooting.PileSprings(stageLocal).getDeformScale
                 End If
                 currentfooting.updateloadgraphics(stageLocal, slabLengthx * 22)
 
@@ -597,31 +597,31 @@ Public Class FRM_3DVIEW
         Dim currentds As Integer = SelectedLoadCase
         Dim stageLocal As Integer = currentStage
 
-        Project3D.DesignSections(currentds).Bridge.ofr.update3Dgraphics(currentds, stageLocal)
+        CountryLookup.Project3D.DesignSections(currentds).Bridge.ofr.update3Dgraphics(currentds, stageLocal)
 
     End Sub
     Sub renderSoilLayers()
         Dim currentds As Integer = SelectedLoadCase
-        Dim currentfn As Integer = Project3D.DesignSections(currentds).CurrentStage
-        Dim xmid As Double = (Project3D.DesignSections(currentds).ProjectInfo.Left + Project3D.DesignSections(currentds).ProjectInfo.Right) / 2
-        Dim ymid As Double = (Project3D.DesignSections(currentds).ProjectInfo.Left + Project3D.DesignSections(currentds).ProjectInfo.Right) / 2
-        If Project3D.DesignSections(currentds).ModelType = 0 Then
-            ymid = Project3D.DesignSections(currentds).Anchors3(0).Y
+        Dim currentfn As Integer = CountryLookup.Project3D.DesignSections(currentds).CurrentStage
+        Dim xmid As Double = (CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Left + CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Right) / 2
+        Dim ymid As Double = (CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Left + CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Right) / 2
+        If CountryLookup.Project3D.DesignSections(currentds).ModelType = 0 Then
+            ymid = CountryLookup.Project3D.DesignSections(currentds).Anchors3(0).Y
         Else
-            ymid = Project3D.DesignSections(currentds).Anchors3(0).Y
-            If (ymid = Project3D.DesignSections(currentds).Footings.Count) > 0 Then
+            ymid = CountryLookup.Project3D.DesignSections(currentds).Anchors3(0).Y
+            If (ymid = CountryLookup.Project3D.DesignSections(currentds).Footings.Count) > 0 Then
 
-                ymid = Project3D.DesignSections(currentds).Footings(0).CenterY
+                ymid = CountryLookup.Project3D.DesignSections(currentds).Footings(0).CenterY
             End If
 
         End If
         Dim BoxLength As Double
         Dim BoxWidth As Double
-        BoxLength = Project3D.DesignSections(currentds).ProjectInfo.Left - Project3D.DesignSections(currentds).ProjectInfo.Right
-        BoxWidth = Project3D.DesignSections(currentds).ProjectInfo.Left - Project3D.DesignSections(currentds).ProjectInfo.Right
+        BoxLength = CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Left - CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Right
+        BoxWidth = CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Left - CountryLookup.Project3D.DesignSections(currentds).ProjectInfo.Right
         Dim distlocal As Double = 0 * Math.Sqrt(Math.Pow(tarPos.x, 2) + Math.Pow(tarPos.y, 2) + Math.Pow(tarPos.z, 2))
 
-        With Project3D.DesignSections(currentds).BoringAtX(0.0, currentfn, Project3D.SoilColor)
+        With CountryLookup.Project3D.DesignSections(currentds).BoringAtX(0.0, currentfn, CountryLookup.Project3D.SoilColor)
             For jlayer = 1 To .Nlayers
                 Dim yt0 As Single = .EL(jlayer)
                 Dim yb0 As Single
@@ -631,7 +631,7 @@ Public Class FRM_3DVIEW
                     yb0 = .EL(jlayer + 1)
                 End If
 
-                PlotRenderer.renderBox(xmid, ymid, CSng(yt0), BoxLength, BoxWidth, CSng(yt0 - yb0), 616, distlocal, Project3D.SoilColor(.Layers(jlayer).A).Color)
+                PlotRenderer.renderBox(xmid, ymid, CSng(yt0), BoxLength, BoxWidth, CSng(yt0 - yb0), 616, distlocal, CountryLookup.Project3D.SoilColor(.Layers(jlayer).A).Color)
 
             Next
 
@@ -643,7 +643,7 @@ Public Class FRM_3DVIEW
     Sub renderSoilLayers(ByVal xL As Double, ByVal xR As Double,
                          ByVal yL As Double, ByVal yR As Double)
         Dim currentds As Integer = SelectedLoadCase
-        Dim currentfn As Integer = Project3D.DesignSections(currentds).CurrentStage
+        Dim currentfn As Integer = CountryLookup.Project3D.DesignSections(currentds).CurrentStage
 
 
 
@@ -653,7 +653,7 @@ Public Class FRM_3DVIEW
         Dim BoxWidth As Double = (yR - yL) * 83
         Dim distlocal As Double = 0 * Math.Sqrt(Math.Pow(tarPos.x, 2) + Math.Pow(tarPos.y, 2) + Math.Pow(tarPos.z, 2))
 
-        With Project3D.DesignSections(currentds).BoringAtX(0.0, currentfn, Project3D.SoilColor)
+        With CountryLookup.Project3D.DesignSections(currentds).BoringAtX(0.0, currentfn, CountryLookup.Project3D.SoilColor)
             For jlayer = 1 To .Nlayers
                 Dim yt0 As Single = .EL(jlayer)
                 Dim yb0 As Single
@@ -663,7 +663,7 @@ Public Class FRM_3DVIEW
                     yb0 = .EL(jlayer + 1)
                 End If
 
-                PlotRenderer.renderBox(xmid, ymid, CSng(yt0), BoxLength, BoxWidth, CSng(yt0 - yb0), 616, distlocal, Project3D.SoilColor(.Layers(jlayer).A).Color)
+                PlotRenderer.renderBox(xmid, ymid, CSng(yt0), BoxLength, BoxWidth, CSng(yt0 - yb0), 616, distlocal, CountryLookup.Project3D.SoilColor(.Layers(jlayer).A).Color)
 
             Next
 

@@ -72,19 +72,19 @@ Public Class FRM_AI_CHAT
 
     Private Function GetCalibratedSoilsToCurrentUnitSystem(ByRef soils As List(Of EarthPressure.SoilLayer2), ByRef GridUnitSystem As Integer, Optional CurrentProjectUnitSystem As Integer = 2) As List(Of EarthPressure.SoilLayer2)
         If GridUnitSystem = CurrentProjectUnitSystem Then Return soils
-        Dim convfactor = DetermineUnitConvertor(GridUnitSystem, CurrentProjectUnitSystem)
-        Dim ResSoils As New List(Of SoilLayer2)
-        SoilLayer2.CopyArray(soils, ResSoils, True, True)
+        Dim convfactor = UnitConversions.DetermineUnitConvertor(GridUnitSystem, CurrentProjectUnitSystem)
+        Dim ResSoils As New List(Of EarthPressure.SoilLayer2)
+        EarthPressure.SoilLayer2.CopyArray(soils, ResSoils, True, True)
         For i = 1 To ResSoils.Count - 1
-            ModifyUnits_Soil(ResSoils(i), convfactor, False)
+            EarthPressure.ModifyUnits_Soil(ResSoils(i), convfactor, False)
         Next
         Return ResSoils
     End Function
     Private Function GetCalibratedSoilToCurrentUnitSystem(ByRef soil As EarthPressure.SoilLayer2, ByRef GridUnitSystem As Integer, Optional CurrentProjectUnitSystem As Integer = 2) As EarthPressure.SoilLayer2
         If GridUnitSystem = CurrentProjectUnitSystem Then Return soil
-        Dim convfactor = DetermineUnitConvertor(GridUnitSystem, CurrentProjectUnitSystem)
+        Dim convfactor = UnitConversions.DetermineUnitConvertor(GridUnitSystem, CurrentProjectUnitSystem)
         Dim ResSoil = soil.Clone(False, False)
-        ModifyUnits_Soil(ResSoil, convfactor, False)
+        EarthPressure.ModifyUnits_Soil(ResSoil, convfactor, False)
         Return ResSoil
     End Function
     Private Sub lockAICHAT()
@@ -278,9 +278,9 @@ Public Class FRM_AI_CHAT
 
 #Region "Soil Adjustment"
     Private Function getSoils(ByRef proj As ProjectModel) As List(Of EarthPressure.SoilLayer2)
-        Dim bd As DesignSection = proj.DesignSections(SelectedLoadCase)
-        Dim bi As Boring = proj.Borings(bd.BoringIndex)
-        Dim SoilProfileNAMEs As New List(Of SoilLayer2)
+        Dim bd As SummaryTableBuilder.DesignSection = proj.DesignSections(SelectedLoadCase)
+        Dim bi As BoringHelpers.Boring = proj.Borings(bd.BoringIndex)
+        Dim SoilProfileNAMEs As New List(Of EarthPressure.SoilLayer2)
         For i = 0 To bi.Layers.Count - 1
             SoilProfileNAMEs.Add(proj.Sleeves(bi.Layers(i).a))
         Next
@@ -289,8 +289,8 @@ Public Class FRM_AI_CHAT
 
 
     Private Sub SetSoils(ByRef proj As ProjectModel, ByRef Soils As List(Of EarthPressure.SoilLayer2))
-        Dim bd As DesignSection = proj.DesignSections(SelectedLoadCase)
-        Dim bi As Boring = proj.Borings(bd.BoringIndex)
+        Dim bd As SummaryTableBuilder.DesignSection = proj.DesignSections(SelectedLoadCase)
+        Dim bi As BoringHelpers.Boring = proj.Borings(bd.BoringIndex)
         For i = 0 To bi.Layers.Count - 1
             Dim Gridtag = proj.Sleeves(bi.Layers(i).a).TAG
             proj.Sleeves(bi.Layers(i).a) = Soils(i)
@@ -336,8 +336,8 @@ Public Class FRM_AI_CHAT
 
             Try
                 Dim SoilsApply As List(Of SoilParametersGeneration.Soil_GPT_Out) = ReadSoils(message)
-                Dim SoilTotal As New List(Of SoilLayer2)
-                Dim SoilprojChangesList As List(Of SoilLayer2) = getSoils(Project3D)
+                Dim SoilTotal As New List(Of EarthPressure.SoilLayer2)
+                Dim SoilprojChangesList As List(Of EarthPressure.SoilLayer2) = getSoils(CountryLookup.Project3D)
 
                 Dim GridSoils As New List(Of String)
                 Try
@@ -368,7 +368,7 @@ Public Class FRM_AI_CHAT
 
 
                         If SoilsApply(i).FoundSoilMatch = True And Notes.ToUpper.Contains("BEST FIT") = False Then
-                            SoilTotal(i + 1) = GetCalibratedSoilToCurrentUnitSystem(SoilTotal(i + 1), Project3D.GeneralInfo.UnitSystem)
+                            SoilTotal(i + 1) = GetCalibratedSoilToCurrentUnitSystem(SoilTotal(i + 1), CountryLookup.Project3D.GeneralInfo.UnitSystem)
 
                             Dim FitRatio As Double
                             If Double.TryParse(SoilsApply(i).FittedSoilRatio, FitRatio) Then
@@ -386,7 +386,7 @@ Public Class FRM_AI_CHAT
                             If SoilsApply(i).ProjectUsed <> "" And SoilsApply(i).ProjectUsed <> "" Then
                                 GridNotes = "From geographical location: " + SoilsApply(i).ProjectUsed + ". "
                             End If
-                            SoilTotal(i + 1) = GetCalibratedSoilToCurrentUnitSystem(SoilTotal(i + 1), 2, Project3D.GeneralInfo.UnitSystem)
+                            SoilTotal(i + 1) = GetCalibratedSoilToCurrentUnitSystem(SoilTotal(i + 1), 2, CountryLookup.Project3D.GeneralInfo.UnitSystem)
                         End If
                         If Notes = "" Then
                             GridSoils.Add("Soil Type: " + SoilTotal(i + 1).GetSoilTypeDescription(SoilTotal(i + 1).SoilType) + " Description: " + SoilTotal(i + 1).Description + " Notes: " + GridNotes)
@@ -410,7 +410,7 @@ Public Class FRM_AI_CHAT
 
 
                         If SoilsApply(i).FoundSoilMatch = True And Notes.ToUpper.Contains("BEST FIT") = False Then
-                            SoilTotal(i) = GetCalibratedSoilToCurrentUnitSystem(SoilTotal(i), Project3D.GeneralInfo.UnitSystem)
+                            SoilTotal(i) = GetCalibratedSoilToCurrentUnitSystem(SoilTotal(i), CountryLookup.Project3D.GeneralInfo.UnitSystem)
 
                             Dim FitRatio As Double
                             If Double.TryParse(SoilsApply(i).FittedSoilRatio, FitRatio) Then
@@ -428,7 +428,7 @@ Public Class FRM_AI_CHAT
                                 GridNotes = "From geographical location: " + SoilsApply(i).ProjectUsed + ". "
                             End If
                             Notes = "BEST FIT"
-                            SoilTotal(i) = GetCalibratedSoilToCurrentUnitSystem(SoilTotal(i), 2, Project3D.GeneralInfo.UnitSystem)
+                            SoilTotal(i) = GetCalibratedSoilToCurrentUnitSystem(SoilTotal(i), 2, CountryLookup.Project3D.GeneralInfo.UnitSystem)
                         End If
                         If Notes = "" Then
                             GridSoils.Add("Soil Type: " + SoilTotal(i).GetSoilTypeDescription(SoilTotal(i).SoilType) + " Description: " + SoilTotal(i).Description + " Notes: " + GridNotes)
@@ -461,7 +461,7 @@ Public Class FRM_AI_CHAT
                                     End Try
 
                                     If SoilsApply(n).FoundSoilMatch = True And Notes.ToUpper.Contains("BEST FIT") = False Then
-                                        SoilTotal(e) = GetCalibratedSoilToCurrentUnitSystem(SoilTotal(e), Project3D.GeneralInfo.UnitSystem)
+                                        SoilTotal(e) = GetCalibratedSoilToCurrentUnitSystem(SoilTotal(e), CountryLookup.Project3D.GeneralInfo.UnitSystem)
 
                                         Dim FitRatio As Double
                                         If Double.TryParse(SoilsApply(n).FittedSoilRatio, FitRatio) Then
@@ -479,7 +479,7 @@ Public Class FRM_AI_CHAT
                                         If SoilsApply(n).ProjectUsed <> "" And SoilsApply(n).ProjectUsed <> "" Then
                                             GridNotes = "From geographical location: " + SoilsApply(n).ProjectUsed + ". "
                                         End If
-                                        SoilTotal(e) = GetCalibratedSoilToCurrentUnitSystem(SoilTotal(e), 2, Project3D.GeneralInfo.UnitSystem)
+                                        SoilTotal(e) = GetCalibratedSoilToCurrentUnitSystem(SoilTotal(e), 2, CountryLookup.Project3D.GeneralInfo.UnitSystem)
 
                                     End If
                                     If Notes = "" Then
@@ -521,10 +521,10 @@ Public Class FRM_AI_CHAT
                         SoilTotal(i).UnitWeightDry = Math.Min(SoilTotal(i).UnitWeightDry, SoilTotal(i).UnitWeightTotal)
                     Next
 
-                    If SoilAdjustmentTolerance Then SoilLayer2.LimitSuforOriginalValues(SoilprojChangesList, SoilTotal, ToleranceSoilMaxRatio)
+                    If SoilAdjustmentTolerance Then EarthPressure.SoilLayer2.LimitSuforOriginalValues(SoilprojChangesList, SoilTotal, ToleranceSoilMaxRatio)
                     Dim SoilsCHECK As New FRM_SoilComparison(SoilprojChangesList, SoilTotal, SoilsApply)
                     If SoilsCHECK.GetVals Then
-                        SetSoils(Project3D, SoilprojChangesList)
+                        SetSoils(CountryLookup.Project3D, SoilprojChangesList)
                         Hide()
                     End If
 

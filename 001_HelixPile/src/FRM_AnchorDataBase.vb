@@ -66,8 +66,8 @@ Public Class FRM_AnchorDataBase
             Fy = CDbl(DataGrid.Item(7, CR).Value)
 
             If ModelInfo.GeneralInfo.UnitSystem >= 2 Then
-                Dim U As UnitConversion
-                U = DetermineUnitConvertor(MaterialTable(1), MaterialTable(ModelInfo.GeneralInfo.UnitSystem - 1))
+                Dim U As UnitConversions.UnitConversion
+                U = UnitConversions.DetermineUnitConvertor(MaterialTable(1), MaterialTable(ModelInfo.GeneralInfo.UnitSystem - 1))
                 Di *= CM1 * U.Dx
                 Dout *= CM1 * U.Dx
                 Anet *= CM1 * U.Dx * U.Dx * CM1
@@ -85,7 +85,7 @@ Public Class FRM_AnchorDataBase
 
             End If
 
-            ResetALLDesignSections(ModelInfo.DesignSections)
+            SummaryTableBuilder.ResetALLDesignSections(ModelInfo.DesignSections)
 
             Me.Hide()
 
@@ -137,52 +137,52 @@ Public Class FRM_AnchorDataBase
         Try
             FileClose(f)
             FileOpen(f, S1, OpenMode.Input)
-            ReadFileLineAndResetN(Filestr, f, N)
+            UnitConversions.ReadFileLineAndResetN(Filestr, f, N)
 
             Dim T As String
-            T = GetTextToCharNew(Filestr, N, ControlChars.Tab)
-            T = GetTextToCharNew(Filestr, N, "/"c)
+            T = UnitConversions.GetTextToCharNew(Filestr, N, ControlChars.Tab)
+            T = UnitConversions.GetTextToCharNew(Filestr, N, "/"c)
             ManufacturerTextBox.Text = T
-            ReadFileLineAndResetN(Filestr, f, N)
-            T = GetTextToCharNew(Filestr, N, ControlChars.Tab)
-            T = GetTextToCharNew(Filestr, N, "/"c)
+            UnitConversions.ReadFileLineAndResetN(Filestr, f, N)
+            T = UnitConversions.GetTextToCharNew(Filestr, N, ControlChars.Tab)
+            T = UnitConversions.GetTextToCharNew(Filestr, N, "/"c)
             WebTextBox.Text = T
 
-            ReadFileLineAndResetN(Filestr, f, N)
-            T = GetTextToCharNew(Filestr, N, ControlChars.Tab)
-            T = GetTextToCharNew(Filestr, N, "/"c)
+            UnitConversions.ReadFileLineAndResetN(Filestr, f, N)
+            T = UnitConversions.GetTextToCharNew(Filestr, N, ControlChars.Tab)
+            T = UnitConversions.GetTextToCharNew(Filestr, N, "/"c)
             TelephoneTextBox.Text = T
 
-            ReadFileLineAndResetN(Filestr, f, N)
-            T = GetTextToCharNew(Filestr, N, ControlChars.Tab)
-            T = GetTextToCharNew(Filestr, N, "/"c)
+            UnitConversions.ReadFileLineAndResetN(Filestr, f, N)
+            T = UnitConversions.GetTextToCharNew(Filestr, N, ControlChars.Tab)
+            T = UnitConversions.GetTextToCharNew(Filestr, N, "/"c)
             CountryTextBox.Text = T
 
-            ReadFileLineAndResetN(Filestr, f, N)
+            UnitConversions.ReadFileLineAndResetN(Filestr, f, N)
             Dim FT As Double
             Dim FA As Double
             Dim FI As Double
 
             Dim Sec() As String
-            Dim UC As UnitConversion
+            Dim UC As UnitConversions.UnitConversion
             DataGrid.Rows.Clear()
-            UC = DetermineUnitConvertor(MaterialTable(1), MaterialTable(0))
+            UC = UnitConversions.DetermineUnitConvertor(MaterialTable(1), MaterialTable(0))
             FT = CM1 * UC.Dx
             FA = UC.PoissonRatio
             FI = UC.DensityFactor
 
             ReDim Sec(7)
             Do Until EOF(f)
-                ReadFileLineAndResetN(Filestr, f, N)
+                UnitConversions.ReadFileLineAndResetN(Filestr, f, N)
                 N = 0
-                Sec(0) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
-                Sec(1) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
-                Sec(2) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
-                Sec(3) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
-                Sec(4) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
-                Sec(5) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
-                Sec(6) = GetTextToCharNew(Filestr, N, ControlChars.Tab)
-                Sec(7) = GetTextToCharNew(Filestr, N, "/"c)
+                Sec(0) = UnitConversions.GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(1) = UnitConversions.GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(2) = UnitConversions.GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(3) = UnitConversions.GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(4) = UnitConversions.GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(5) = UnitConversions.GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(6) = UnitConversions.GetTextToCharNew(Filestr, N, ControlChars.Tab)
+                Sec(7) = UnitConversions.GetTextToCharNew(Filestr, N, "/"c)
 
                 Dim D As Double
 

@@ -23,18 +23,18 @@ Public Class FRM_CPT2
         InitializeComponent()
         InitFormLocale()
         Dim myds As Integer = AppState.ActiveDesignKey
-        myds = GetMyDSparent(DesignSections, myds)
+        myds = GetMyDSparent(MOD_3D_Project.DesignSections, myds)
 
-        Dim tx As ProjectInfoHelper.ProjectInfo2 = GeneralInfo()
+        Dim tx As ProjectInfoHelper.ProjectInfo2 = CountryLookup.GeneralInfo()
         ChangeGRDcptHeadersUnits(tx)
 
         Dim cp As New CptAnalysis.CptSounding(1)
 
-        If Project3D.CPTs IsNot Nothing Then
+        If CountryLookup.Project3D.CPTs IsNot Nothing Then
 
-            If Project3D.CPTs.Count > 0 Then
+            If CountryLookup.Project3D.CPTs.Count > 0 Then
 
-                cp.copyCPTlogs(Project3D.CPTs, FormCPTs)
+                cp.copyCPTlogs(CountryLookup.Project3D.CPTs, FormCPTs)
                 UpdateCPTList(FormCPTs)
 
                 Try
@@ -48,15 +48,15 @@ Public Class FRM_CPT2
         Else
             EnableCPTforms(False)
         End If
-        ValueTextBox.Text = DesignSections(myds).Stages(0).nqu(0).Y
+        ValueTextBox.Text = MOD_3D_Project.DesignSections(myds).Stages(0).nqu(0).Y
 
         Me.ShowDialog()
 
 
         Try
             If GetvaluesB Then
-                cp.copyCPTlogs(FormCPTs, Project3D.CPTs)
-                Call ExamineAllLinks(myds, DesignSections)
+                cp.copyCPTlogs(FormCPTs, CountryLookup.Project3D.CPTs)
+                Call SummaryTableBuilder.ExamineAllLinks(myds, MOD_3D_Project.DesignSections)
             End If
 
         Catch ex As Exception
@@ -124,7 +124,7 @@ Public Class FRM_CPT2
         Dim myNumber As Double
         Try
 
-            ValidateNumber(a)
+            UnitConversions.ValidateNumber(a)
             Try
                 myNumber = a.Text
             Catch ex As Exception
@@ -152,7 +152,7 @@ Public Class FRM_CPT2
         Dim myNumber As Double
         Try
 
-            ValidateNumber(a)
+            UnitConversions.ValidateNumber(a)
             Try
                 myNumber = a.Text
             Catch ex As Exception
@@ -180,7 +180,7 @@ Public Class FRM_CPT2
         Dim myNumber As Double
         Try
 
-            ValidateNumber(a)
+            UnitConversions.ValidateNumber(a)
             Try
                 myNumber = a.Text
             Catch ex As Exception
@@ -954,16 +954,16 @@ Public Class FRM_CPT2
     End Sub
     Private Sub OpenfileCPT_Ok(a As Object, b As System.ComponentModel.CancelEventArgs) Handles ImportFileDialog.FileOk
         Dim myS As Integer = -1
-        Dim newCPT As New CptAnalysis.CptSounding(GeneralInfo.UnitSystem)
+        Dim newCPT As New CptAnalysis.CptSounding(CountryLookup.GeneralInfo.UnitSystem)
         Dim fn As Integer = FreeFile()
         Try
             FileOpen(fn, ImportFileDialog.FileName, OpenMode.Input)
 
 
             If ImportFileDialog.FileName.ToUpper.EndsWith(".TAB") Then
-                newCPT.ImportGregDrillingRecord(fn, GeneralInfo)
+                newCPT.ImportGregDrillingRecord(fn, CountryLookup.GeneralInfo)
             Else
-                newCPT.ImportGeneralTab(fn, GeneralInfo)
+                newCPT.ImportGeneralTab(fn, CountryLookup.GeneralInfo)
             End If
 
             myS = Me.FormCPTs.Count
@@ -1001,7 +1001,7 @@ Public Class FRM_CPT2
             If ind >= 0 Then
                 Dim Z = FormCPTs.Item(ind)
 
-                Z.ProcessProperties(GeneralInfo, DesignSections(0).Water.DesignHSeaLevel)
+                Z.ProcessProperties(CountryLookup.GeneralInfo, MOD_3D_Project.DesignSections(0).Water.DesignHSeaLevel)
                 UpdateCPTform(FormCPTs(ind))
             End If
         Catch ex As Exception

@@ -3,26 +3,26 @@ Public Class FRM_DownDragSettings
 
     Public Sub New(ByRef nDES As Integer, ByRef iST As Integer)
         InitializeComponent()
-        Dim iu As Integer = GetMyDSparent(Project3D.DesignSections, nDES)
+        Dim iu As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nDES)
 
-        updateFRM(DesignSections(iu).Stages(iST).d.DownDragSettings)
+        updateFRM(MOD_3D_Project.DesignSections(iu).Stages(iST).d.DownDragSettings)
         ShowDialog()
 
         If GetFRM Then
-            GetForm(DesignSections(iu).Stages(iST).d.DownDragSettings, DesignSections(iu).Stages(iST).d)
+            GetForm(MOD_3D_Project.DesignSections(iu).Stages(iST).d.DownDragSettings, MOD_3D_Project.DesignSections(iu).Stages(iST).d)
             If ChkAllStages.Checked Then
-                For i = 1 To DesignSections(iu).Stages.Count - 1
-                    GetForm(DesignSections(iu).Stages(i).d.DownDragSettings, DesignSections(iu).Stages(i).d)
+                For i = 1 To MOD_3D_Project.DesignSections(iu).Stages.Count - 1
+                    GetForm(MOD_3D_Project.DesignSections(iu).Stages(i).d.DownDragSettings, MOD_3D_Project.DesignSections(iu).Stages(i).d)
                 Next
-                ResetCalculatedDesignSection(DesignSections(iu), True)
-                ExamineAllLinks(iu, DesignSections())
+                ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(iu), True)
+                SummaryTableBuilder.ExamineAllLinks(iu, MOD_3D_Project.DesignSections())
             End If
             If ChkAllSections.Checked Then
-                For ii = 1 To DesignSections.GetUpperBound(0)
-                    For i = 1 To DesignSections(ii).Stages.Count - 1
-                        GetForm(DesignSections(ii).Stages(i).d.DownDragSettings, DesignSections(ii).Stages(i).d)
+                For ii = 1 To MOD_3D_Project.DesignSections.GetUpperBound(0)
+                    For i = 1 To MOD_3D_Project.DesignSections(ii).Stages.Count - 1
+                        GetForm(MOD_3D_Project.DesignSections(ii).Stages(i).d.DownDragSettings, MOD_3D_Project.DesignSections(ii).Stages(i).d)
                     Next
-                    ResetCalculatedDesignSection(DesignSections(ii), True)
+                    ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(ii), True)
                 Next
             End If
         End If
@@ -34,15 +34,15 @@ Public Class FRM_DownDragSettings
         CbxNeutralZone.SelectedIndex = a.NeutralZoneDefinition
         TxtDepth.Text = a.Depth
         TxtElevation.Text = a.NeutralZoneElevation
-        LblDepthUnit.Text = GeneralInfo.pan
-        LblElevationUnit.Text = GeneralInfo.pan
-        LblInitialDepthUnit.Text = GeneralInfo.pan
+        LblDepthUnit.Text = MOD_3D_Project.GeneralInfo.pan
+        LblElevationUnit.Text = MOD_3D_Project.GeneralInfo.pan
+        LblInitialDepthUnit.Text = MOD_3D_Project.GeneralInfo.pan
         CbxPointMode.SelectedIndex = a.SettlementMode
         TxtInitialDepth.Text = a.InitialDepth
         TxtTolerance.Text = a.Tolerance
         Dim z As Integer = -1
-        ColX.HeaderText += ChrW(59663) + GeneralInfo.pan + ChrW(62921)
-        ColY.HeaderText += ChrW(59663) + GeneralInfo.d + ChrW(62921)
+        ColX.HeaderText += ChrW(59663) + MOD_3D_Project.GeneralInfo.pan + ChrW(62921)
+        ColY.HeaderText += ChrW(59663) + MOD_3D_Project.GeneralInfo.d + ChrW(62921)
         For Each lp In a.SettlementPoints
             GridPoints.Rows.Add()
             z += 1

@@ -68,7 +68,7 @@ Public Class FRM_DrawPlanNew
 
         'Move Y Text parameters
 
-        centerX = 0.5 * (DesignSections(nSectionCur1).ProjectInfo.Right + DesignSections(nSectionCur1).ProjectInfo.Left)
+        centerX = 0.5 * (CountryLookup.DesignSections(nSectionCur1).ProjectInfo.Right + CountryLookup.DesignSections(nSectionCur1).ProjectInfo.Left)
         centerY = 1.0
 
 
@@ -97,13 +97,13 @@ Public Class FRM_DrawPlanNew
         plotSettings.ShowBorder = False
         plotSettings.DrawCurve = False
 
-        currentStage = DesignSections(sectionIndex).CurrentStage
+        currentStage = CountryLookup.DesignSections(sectionIndex).CurrentStage
 
 
         'fill it with default value
         Try
-            DesignSections(0).Anchors3(0).Copy(tempPile.Element, False, False)
-            tempPile.ResetDetailedSection(Project3D)
+            CountryLookup.DesignSections(0).Anchors3(0).Copy(tempPile.Element, False, False)
+            tempPile.ResetDetailedSection(CountryLookup.Project3D)
             tempPile.Element.Pile.IsActive(0) = True
 
         Catch ex As Exception
@@ -111,7 +111,7 @@ Public Class FRM_DrawPlanNew
         End Try
 
 
-        Dim StageNumbers = DesignSections(sectionIndex).GetNumberOfStages
+        Dim StageNumbers = CountryLookup.DesignSections(sectionIndex).GetNumberOfStages
         If isProjectPlan = False Then
         Else
         End If
@@ -139,16 +139,16 @@ Public Class FRM_DrawPlanNew
         Try
 
             If isDragging = False And e.Button = Windows.Forms.MouseButtons.Left Then
-                Call PlanRenderer2.DetectPlan_MouseDown(currentStage, nx, ny, DesignSections(sectionIndex).ProjectInfo, detectedKind, detectedFooting, detectedPile, detectedItem, False, sectionIndex, DesignSections(sectionIndex), mousePoint)
+                Call PlanRenderer2.DetectPlan_MouseDown(currentStage, nx, ny, CountryLookup.DesignSections(sectionIndex).ProjectInfo, detectedKind, detectedFooting, detectedPile, detectedItem, False, sectionIndex, CountryLookup.DesignSections(sectionIndex), mousePoint)
                 If detectedKind >= 0 Then
                     If e.Clicks = 1 Then
                         Select Case detectedKind
                             Case 0
                                 'Plan Support DML
-                                DesignSections(sectionIndex).Footings(detectedFooting).BaseSoil.IsEnabled = True
+                                CountryLookup.DesignSections(sectionIndex).Footings(detectedFooting).BaseSoil.IsEnabled = True
                             Case 2
                                 'Pile Support DML
-                                DesignSections(sectionIndex).Footings(detectedFooting).Piles(detectedPile).Element.Pile.BottomEnd.IsEnabled = True
+                                CountryLookup.DesignSections(sectionIndex).Footings(detectedFooting).Piles(detectedPile).Element.Pile.BottomEnd.IsEnabled = True
                         End Select
 
                     End If
@@ -198,15 +198,15 @@ Public Class FRM_DrawPlanNew
         Select Case isProjectPlan
             Case False
                 Try
-                    PlanRenderer2.DrawPlan(myGraphics, plotSettings, currentStage, Nothing, DesignSections(sectionIndex).Stages(DesignSections(sectionIndex).CurrentStage), DesignSections(sectionIndex).Stages(DesignSections(sectionIndex).CurrentStage).WaterData, Nothing, centerX, centerY, planScale, auxScale, DesignSections(sectionIndex).ProjectInfo, marginLeft, marginTop, drawWidth, drawHeight, linkEnabled, showLabels, DesignSections(sectionIndex), PlanDrawing.ShowSecondOverlay, LateralPileDrawing.DrawingSettings.ShowStressRatios, ActiveLayer, LateralPileDrawing.DrawingSettings.DisplayUnitIndex)
+                    PlanRenderer2.DrawPlan(myGraphics, plotSettings, currentStage, Nothing, CountryLookup.DesignSections(sectionIndex).Stages(CountryLookup.DesignSections(sectionIndex).CurrentStage), CountryLookup.DesignSections(sectionIndex).Stages(CountryLookup.DesignSections(sectionIndex).CurrentStage).WaterData, Nothing, centerX, centerY, planScale, auxScale, CountryLookup.DesignSections(sectionIndex).ProjectInfo, marginLeft, marginTop, drawWidth, drawHeight, linkEnabled, showLabels, CountryLookup.DesignSections(sectionIndex), PlanDrawing.ShowSecondOverlay, LateralPileDrawing.DrawingSettings.ShowStressRatios, ActiveLayer, LateralPileDrawing.DrawingSettings.DisplayUnitIndex)
                 Catch ex As Exception
 
                 End Try
 
                 'Draw EntryPoint for Detection Purposes
                 Try
-                    For Each Footing In DesignSections(sectionIndex).Footings
-                        Footing.GenerateDetectionPathTopView(sectionIndex, plotSettings, currentStage, marginLeft, marginTop, DesignSections(sectionIndex).ProjectInfo, DesignSections(sectionIndex), planScale)
+                    For Each Footing In CountryLookup.DesignSections(sectionIndex).Footings
+                        Footing.GenerateDetectionPathTopView(sectionIndex, plotSettings, currentStage, marginLeft, marginTop, CountryLookup.DesignSections(sectionIndex).ProjectInfo, CountryLookup.DesignSections(sectionIndex), planScale)
                     Next
                 Catch ex As Exception
 
@@ -231,7 +231,7 @@ Public Class FRM_DrawPlanNew
                 End If
 
                 Try
-                    PlanRenderer2.Draw_ProjectPlan(myGraphics, currentStage, DesignSections(sectionIndex), Nothing, Project3D.GeneralInfo, plotSettings, drawHeight, drawWidth, marginLeft, marginTop, centerX, centerY, planScale, showLabels, showLabels, PlanRenderer2.StageCount, False, MemberFlags, PlanDrawing.ShowSecondOverlay, ShowHingeSymbols, False, linkEnabled, ActiveLayer, LateralPileDrawing.DrawingSettings.DisplayUnitIndex)
+                    PlanRenderer2.Draw_ProjectPlan(myGraphics, currentStage, CountryLookup.DesignSections(sectionIndex), Nothing, CountryLookup.Project3D.GeneralInfo, plotSettings, drawHeight, drawWidth, marginLeft, marginTop, centerX, centerY, planScale, showLabels, showLabels, PlanRenderer2.StageCount, False, MemberFlags, PlanDrawing.ShowSecondOverlay, ShowHingeSymbols, False, linkEnabled, ActiveLayer, LateralPileDrawing.DrawingSettings.DisplayUnitIndex)
 
                     'Draw Selected Items with another Color
                     DrawSelectedPaths_plan(myGraphics, System.Drawing.Color.Cyan)
@@ -244,7 +244,7 @@ Public Class FRM_DrawPlanNew
 
 
         'Draw Temporary Items
-        Call DrawTemporaryItems(myGraphics, DesignSections(sectionIndex), currentStage, plotSettings, marginLeft, marginTop, 0.0, 0.0)
+        Call DrawTemporaryItems(myGraphics, CountryLookup.DesignSections(sectionIndex), currentStage, plotSettings, marginLeft, marginTop, 0.0, 0.0)
 
         Call buffGraphics.Render()
 
@@ -293,8 +293,8 @@ Public Class FRM_DrawPlanNew
         Dim detectedText As String
         Dim selectionChanged As Boolean
 
-        For c = 0 To DesignSections().GetUpperBound(0)
-            nMaxStage = Math.Max(nMaxStage, DesignSections(c).GetNumberOfStages)
+        For c = 0 To CountryLookup.DesignSections().GetUpperBound(0)
+            nMaxStage = Math.Max(nMaxStage, CountryLookup.DesignSections(c).GetNumberOfStages)
         Next
 
 
@@ -321,8 +321,8 @@ Public Class FRM_DrawPlanNew
             Try
                 FootingModule.Footings.Add(New FootingModule.Footing(True))
                 nFoot = FootingModule.Footings.Count - 1
-                Dim ySurface As Double = SurfaceCalculations.Y_SurfaceNoWalls(DesignSections(sectionIndex).CurrentStage, nx, DesignSections(sectionIndex).Stages(DesignSections(sectionIndex).CurrentStage))
-                FootingModule.Footings(nFoot).SetDefault(nx, ySurface, nFoot, DesignSections(sectionIndex).CurrentStage, DesignSections(sectionIndex).Walls(0), DesignSections(sectionIndex).Geometry.UnitSystem, nMaxStage)
+                Dim ySurface As Double = SurfaceCalculations.Y_SurfaceNoWalls(CountryLookup.DesignSections(sectionIndex).CurrentStage, nx, CountryLookup.DesignSections(sectionIndex).Stages(CountryLookup.DesignSections(sectionIndex).CurrentStage))
+                FootingModule.Footings(nFoot).SetDefault(nx, ySurface, nFoot, CountryLookup.DesignSections(sectionIndex).CurrentStage, CountryLookup.DesignSections(sectionIndex).Walls(0), CountryLookup.DesignSections(sectionIndex).Geometry.UnitSystem, nMaxStage)
                 FootingModule.Footings(nFoot).CenterY = ny
             Catch ex As Exception
 
@@ -330,7 +330,7 @@ Public Class FRM_DrawPlanNew
 
             Try
 
-                Dim footingForm As New FootingDesignForm(0, nFoot, DesignSections(sectionIndex).Geometry.UnitSystem, DesignSections(sectionIndex).CurrentStage, False, -1, -1, -1, sectionIndex)
+                Dim footingForm As New FootingDesignForm(0, nFoot, CountryLookup.DesignSections(sectionIndex).Geometry.UnitSystem, CountryLookup.DesignSections(sectionIndex).CurrentStage, False, -1, -1, -1, sectionIndex)
                 'Avoid Double Click
                 DeepCommandManager.ResetAllCommand()
                 Parent.Invalidate()
@@ -347,13 +347,13 @@ Public Class FRM_DrawPlanNew
 
 
             Try
-                Dim nUnSel = DesignSections(sectionIndex).Footings.Count - 1
+                Dim nUnSel = CountryLookup.DesignSections(sectionIndex).Footings.Count - 1
                 For c = 0 To nUnSel
-                    Dim Fkw = DesignSections(sectionIndex).Footings(c)
-                    If Fkw.IsActive(DesignSections(sectionIndex).CurrentStage) Then
+                    Dim Fkw = CountryLookup.DesignSections(sectionIndex).Footings(c)
+                    If Fkw.IsActive(CountryLookup.DesignSections(sectionIndex).CurrentStage) Then
                         If Fkw.BaseSoil.IsDetected(mousePoint.X, mousePoint.Y) Then
-                            Fkw.AddPile(tempPile.Element.XCoordinate, CDbl(tempPile.Element.YCoordinate), tempPile, Project3D)
-                            SummaryTableBuilder.ExamineAllLinks(sectionIndex, DesignSections())
+                            Fkw.AddPile(tempPile.Element.XCoordinate, CDbl(tempPile.Element.YCoordinate), tempPile, CountryLookup.Project3D)
+                            SummaryTableBuilder.ExamineAllLinks(sectionIndex, CountryLookup.DesignSections())
                             Parent.Invalidate()
                         End If
                     End If
@@ -394,7 +394,7 @@ Public Class FRM_DrawPlanNew
                 excavationY(excavationPointCount) = cursorY
 
                 excavationPointCount = excavationPointCount + 1
-                DesignSections(sectionIndex).IsPrecast = False
+                CountryLookup.DesignSections(sectionIndex).IsPrecast = False
 
                 Exit Sub
             End If
@@ -413,7 +413,7 @@ Public Class FRM_DrawPlanNew
         Try
             If isProjectPlan = False Then
 
-                Call PlanRenderer2.DetectPlan_MouseDown(DesignSections(sectionIndex).CurrentStage, nx, ny, DesignSections(sectionIndex).ProjectInfo, detectedKind, detectedFooting, detectedPile, detectedItem, True, sectionIndex, DesignSections(sectionIndex), mousePoint)
+                Call PlanRenderer2.DetectPlan_MouseDown(CountryLookup.DesignSections(sectionIndex).CurrentStage, nx, ny, CountryLookup.DesignSections(sectionIndex).ProjectInfo, detectedKind, detectedFooting, detectedPile, detectedItem, True, sectionIndex, CountryLookup.DesignSections(sectionIndex), mousePoint)
 
                 If (detectedKind >= 0 And DeepCommandManager.IsActive(cmdERASEFOOTING) = False) AndAlso (e.Clicks = 2 Or e.Button = System.Windows.Forms.MouseButtons.Right) Then
                     PlanContextMenu.Show(Me, mousePoint)
@@ -465,9 +465,9 @@ Public Class FRM_DrawPlanNew
         If isProjectPlan Then
             Dim asmk As String = "Z="
             Try
-                SelectedIndex = StagesTabs.SelectedIndex
+                CountryLookup.SelectedIndex = StagesTabs.SelectedIndex
                 Dim za As Double = 1.0
-                asmk = "Z robinet envelope (μεταξύ Stage0 & Stage" & Math.Round(za, 3) & GeneralInfo().Panel
+                asmk = "Z robinet envelope (μεταξύ Stage0 & Stage" & Math.Round(za, 3) & CountryLookup.GeneralInfo().Panel
 
             Catch ex As Exception
 
@@ -562,7 +562,7 @@ Public Class FRM_DrawPlanNew
         End If
 
         Try
-            Call PlanRenderer2.DetectPlan_MouseDown(DesignSections(sectionIndex).CurrentStage, mx, my, DesignSections(sectionIndex).ProjectInfo, detectedKind, detectedFooting, detectedPile, detectedItem, True, sectionIndex, DesignSections(sectionIndex), mousePoint)
+            Call PlanRenderer2.DetectPlan_MouseDown(CountryLookup.DesignSections(sectionIndex).CurrentStage, mx, my, CountryLookup.DesignSections(sectionIndex).ProjectInfo, detectedKind, detectedFooting, detectedPile, detectedItem, True, sectionIndex, CountryLookup.DesignSections(sectionIndex), mousePoint)
             If detectedKind >= 0 Then PlanContextMenu.Show(Me, mousePoint)
         Catch ex As Exception
 
@@ -572,7 +572,7 @@ Public Class FRM_DrawPlanNew
     Public Sub Key_Down(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown, InputBox.KeyDown
 
         Dim dincr As Double = 5.0
-        If GeneralInfo().UnitSystem > 1 Then dincr = 2.0
+        If CountryLookup.GeneralInfo().UnitSystem > 1 Then dincr = 2.0
 
 
         Dim redraw As Boolean
@@ -609,7 +609,7 @@ Public Class FRM_DrawPlanNew
     Public Sub Key_Press(ByVal sender As Object, ByVal ex As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress, InputBox.KeyPress
 
 
-        Dim d1 As Integer = DesignSections(sectionIndex).CurrentStage
+        Dim d1 As Integer = CountryLookup.DesignSections(sectionIndex).CurrentStage
         ShowNews = False
 
         Dim i As Integer
@@ -697,14 +697,14 @@ Public Class FRM_DrawPlanNew
             isDragging = True
 
 
-            Call PlanRenderer2.DetectPlan_MouseDown(DesignSections(sectionIndex).CurrentStage, Fx, Fy, DesignSections(sectionIndex).ProjectInfo, detectedKind, detectedFooting, detectedPile, detectedItem, False, sectionIndex, DesignSections(sectionIndex), mousePoint)
+            Call PlanRenderer2.DetectPlan_MouseDown(CountryLookup.DesignSections(sectionIndex).CurrentStage, Fx, Fy, CountryLookup.DesignSections(sectionIndex).ProjectInfo, detectedKind, detectedFooting, detectedPile, detectedItem, False, sectionIndex, CountryLookup.DesignSections(sectionIndex), mousePoint)
 
             'This Sub will determine all variables which identify the clicked object    
             Select Case detectedKind
                 Case 0
                     Try
                         'Plan Support DML
-                        Dim p As New FootingDesignForm(1, 0, Project3D.GeneralInfo.UnitSystem, DesignSections(sectionIndex).CurrentStage, True, detectedFooting, detectedPile, detectedItem, sectionIndex)
+                        Dim p As New FootingDesignForm(1, 0, CountryLookup.Project3D.GeneralInfo.UnitSystem, CountryLookup.DesignSections(sectionIndex).CurrentStage, True, detectedFooting, detectedPile, detectedItem, sectionIndex)
 
                         p.Dispose()
                     Catch ex As Exception
@@ -716,7 +716,7 @@ Public Class FRM_DrawPlanNew
 
                     If detectedFooting >= 0 Then
 
-                        Dim p As New FootingDesignForm(1, detectedFooting, Project3D.GeneralInfo.UnitSystem, DesignSections(sectionIndex).CurrentStage, False, -1, -1, -1, sectionIndex)
+                        Dim p As New FootingDesignForm(1, detectedFooting, CountryLookup.Project3D.GeneralInfo.UnitSystem, CountryLookup.DesignSections(sectionIndex).CurrentStage, False, -1, -1, -1, sectionIndex)
                         Try
                             p.Dispose()
 
@@ -732,7 +732,7 @@ Public Class FRM_DrawPlanNew
                 Case 2
                     If detectedPile >= 0 Then
                         'Pile Support DML
-                        Dim pileForm As New FRM_HelicalPileSupport(DesignSections(sectionIndex).Footings(detectedFooting).Piles(detectedPile).Element.Pile, currentStage, pileChanged, sectionIndex, DesignSections(sectionIndex).Footings(detectedFooting).Piles(detectedPile).Element.Results)
+                        Dim pileForm As New FRM_HelicalPileSupport(CountryLookup.DesignSections(sectionIndex).Footings(detectedFooting).Piles(detectedPile).Element.Pile, currentStage, pileChanged, sectionIndex, CountryLookup.DesignSections(sectionIndex).Footings(detectedFooting).Piles(detectedPile).Element.Results)
                         Refresh()
 
                     End If
@@ -751,7 +751,7 @@ Public Class FRM_DrawPlanNew
         Dim g As Graphics = Graphics.FromImage(bitmap1)
         Try
             g.Clear(Color.White)
-            PlanRenderer2.DrawPlan(g, plotSettings, DesignSections(sectionIndex).CurrentStage, FootingModule.Footings, DesignSections(sectionIndex).Stages(DesignSections(sectionIndex).CurrentStage), DesignSections(sectionIndex).Stages(DesignSections(sectionIndex).CurrentStage).WaterData, Nothing, centerX, centerY, planScale, auxScale, DesignSections(sectionIndex).ProjectInfo, marginLeft, marginTop, n1, n2, showLabels, showLabels, DesignSections(sectionIndex), PlanDrawing.ShowSecondOverlay, True, ActiveLayer, LateralPileDrawing.DrawingSettings.DisplayUnitIndex)
+            PlanRenderer2.DrawPlan(g, plotSettings, CountryLookup.DesignSections(sectionIndex).CurrentStage, FootingModule.Footings, CountryLookup.DesignSections(sectionIndex).Stages(CountryLookup.DesignSections(sectionIndex).CurrentStage), CountryLookup.DesignSections(sectionIndex).Stages(CountryLookup.DesignSections(sectionIndex).CurrentStage).WaterData, Nothing, centerX, centerY, planScale, auxScale, CountryLookup.DesignSections(sectionIndex).ProjectInfo, marginLeft, marginTop, n1, n2, showLabels, showLabels, CountryLookup.DesignSections(sectionIndex), PlanDrawing.ShowSecondOverlay, True, ActiveLayer, LateralPileDrawing.DrawingSettings.DisplayUnitIndex)
             Clipboard.SetDataObject(bitmap1, True)
 
             g.Dispose()
@@ -778,18 +778,18 @@ Public Class FRM_DrawPlanNew
     Private Sub PrintDRplan(ByVal sender As Object, ByVal e As Drawing.Printing.PrintPageEventArgs)
         Dim PFgen0 As GraphDrawing2.GraphSettings = New GraphDrawing2.GraphSettings
 
-        PFgen0 = DesignSections(sectionIndex).GroundProfile
+        PFgen0 = CountryLookup.DesignSections(sectionIndex).GroundProfile
         Dim g As Graphics = e.Graphics
         Try
-            ProjectInfoHelper.PrintHeader(DesignSections(sectionIndex).ProjectInfo, 290, 290, e, 0)
+            ProjectInfoHelper.PrintHeader(CountryLookup.DesignSections(sectionIndex).ProjectInfo, 290, 290, e, 0)
 
-            PlanRenderer2.DrawPlan(g, plotSettings, DesignSections(sectionIndex).CurrentStage, FootingModule.Footings, DesignSections(sectionIndex).Stages(DesignSections(sectionIndex).CurrentStage), DesignSections(sectionIndex).Stages(DesignSections(sectionIndex).CurrentStage).WaterData, Nothing, centerX, centerY, planScale, auxScale, DesignSections(sectionIndex).ProjectInfo, 290, 1530, 340, 1931, showLabels, showLabels, DesignSections(sectionIndex), PlanDrawing.ShowSecondOverlay, True, ActiveLayer, LateralPileDrawing.DrawingSettings.DisplayUnitIndex)
+            PlanRenderer2.DrawPlan(g, plotSettings, CountryLookup.DesignSections(sectionIndex).CurrentStage, FootingModule.Footings, CountryLookup.DesignSections(sectionIndex).Stages(CountryLookup.DesignSections(sectionIndex).CurrentStage), CountryLookup.DesignSections(sectionIndex).Stages(CountryLookup.DesignSections(sectionIndex).CurrentStage).WaterData, Nothing, centerX, centerY, planScale, auxScale, CountryLookup.DesignSections(sectionIndex).ProjectInfo, 290, 1530, 340, 1931, showLabels, showLabels, CountryLookup.DesignSections(sectionIndex), PlanDrawing.ShowSecondOverlay, True, ActiveLayer, LateralPileDrawing.DrawingSettings.DisplayUnitIndex)
         Catch ex As Exception
 
         End Try
 
 
-        DesignSections(sectionIndex).GroundProfile = PFgen0
+        CountryLookup.DesignSections(sectionIndex).GroundProfile = PFgen0
     End Sub
 
     Private Sub FRM_DrawPlan_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
@@ -809,15 +809,15 @@ Public Class FRM_DrawPlanNew
                 Select Case detectedKind
                     Case 1 'Footing
                         'ask for re-calculations
-                        If IsCalculated = True Then
+                        If UnitConversions.IsCalculated = True Then
                             Dim AskMsg As String = "If you move the within tolerance footing's position then" + vbCrLf + "all stages' web loads should be calculated again."
                             Beep()
                             Dim AskRecal As MsgBoxResult = MsgBox(AskMsg, MsgBoxStyle.YesNo, "Footing Placement")
                             If AskRecal <> MsgBoxResult.Yes Then Exit Sub
 
 
-                            IsCalculated = False
-                            SummaryTableBuilder.ResetCalculatedDesignSection(DesignSections(sectionIndex), False)
+                            UnitConversions.IsCalculated = False
+                            SummaryTableBuilder.ResetCalculatedDesignSection(CountryLookup.DesignSections(sectionIndex), False)
                         End If
                         FootingModule.Footings(detectedFooting).CenterX = nx
                         FootingModule.Footings(detectedFooting).CenterY = ny
@@ -862,7 +862,7 @@ Public Class FRM_DrawPlanNew
 
             If myIndex >= 0 Then
                 currentStage = myIndex
-                SelectedIndex = currentStage
+                CountryLookup.SelectedIndex = currentStage
                 Me.Invalidate()
             End If
 
@@ -885,7 +885,7 @@ Public Class FRM_DrawPlanNew
 
             End Try
         ElseIf DeepCommandManager.IsActive(cmdPROJECTXYZ) Then
-            SummaryTableBuilder.DrawExcavate(gr, excavationX, excavationY, stage, marginLeft, marginTop, settings, DesignSections(sectionIndex).Geometry, DesignSections(sectionIndex), Color.Black)
+            SummaryTableBuilder.DrawExcavate(gr, excavationX, excavationY, stage, marginLeft, marginTop, settings, CountryLookup.DesignSections(sectionIndex).Geometry, CountryLookup.DesignSections(sectionIndex), Color.Black)
         Else
             If DeepCommandManager.IsActive(cmdADDpilesinPath) Then
                 Try
@@ -907,18 +907,18 @@ Public Class FRM_DrawPlanNew
 
     End Sub
     Private Sub TempFooting_Redim()
-        Dim StageNumbers = DesignSections(sectionIndex).GetNumberOfStages
+        Dim StageNumbers = CountryLookup.DesignSections(sectionIndex).GetNumberOfStages
 
         Dim nNewFooting As Integer = FootingModule.Footings.Count - 1
         nNewFooting = nNewFooting + 1
-        Dim ysl As Double = DesignSections(sectionIndex).Stages(0).LeftSurface(0).Y
-        tempFooting.SetDefault(cursorX, ysl, nNewFooting, 0, DesignSections(sectionIndex).Walls(0), Project3D.GeneralInfo.UnitSystem, DesignSections(sectionIndex).GetNumberOfStages)
+        Dim ysl As Double = CountryLookup.DesignSections(sectionIndex).Stages(0).LeftSurface(0).Y
+        tempFooting.SetDefault(cursorX, ysl, nNewFooting, 0, CountryLookup.DesignSections(sectionIndex).Walls(0), CountryLookup.Project3D.GeneralInfo.UnitSystem, CountryLookup.DesignSections(sectionIndex).GetNumberOfStages)
     End Sub
 
     Private Sub TempFootingLoad_DrawPlan(ByRef gr As Graphics, ByRef section As SummaryTableBuilder.DesignSection, ByRef stage As Integer, ByVal settings As GraphDrawing2.GraphSettings, ByRef left As Integer, ByRef top As Integer, ByRef offset As Double)
         tempFooting.CenterX = cursorX
         tempFooting.CenterY = cursorY
-        tempFooting.DrawPlan(gr, Color.LightGray, stage, settings, left, top, settings.XScale, False, False, Project3D.GeneralInfo, False, 0, DesignSections(sectionIndex), 0, False, False, False, 0, False, False)
+        tempFooting.DrawPlan(gr, Color.LightGray, stage, settings, left, top, settings.XScale, False, False, CountryLookup.Project3D.GeneralInfo, False, 0, CountryLookup.DesignSections(sectionIndex), 0, False, False, False, 0, False, False)
     End Sub
     Public Sub MTXT_COMMAND_KD(ByVal sender As Object, ByVal ex As System.Windows.Forms.KeyEventArgs) Handles InputBox.KeyDown
         Dim Keycode As Long
@@ -926,8 +926,8 @@ Public Class FRM_DrawPlanNew
 
         Dim nMaxStage As Integer = 0
 
-        For c = 0 To DesignSections().GetUpperBound(0)
-            nMaxStage = Math.Max(nMaxStage, DesignSections(c).GetNumberOfStages)
+        For c = 0 To CountryLookup.DesignSections().GetUpperBound(0)
+            nMaxStage = Math.Max(nMaxStage, CountryLookup.DesignSections(c).GetNumberOfStages)
         Next
 
         Keycode = ex.KeyData
@@ -937,7 +937,7 @@ Public Class FRM_DrawPlanNew
         Dim N As Integer
 
         N = ex.KeyValue
-        Dim nStage As Integer = DesignSections(sectionIndex).CurrentStage
+        Dim nStage As Integer = CountryLookup.DesignSections(sectionIndex).CurrentStage
         Try
             If N = Keys.Delete And S = "" Then Exit Sub
         Catch ex2 As Exception
@@ -969,11 +969,11 @@ Public Class FRM_DrawPlanNew
             If isProjectPlan = False Then
 
                 Try
-                    For nF = 0 To DesignSections(sectionIndex).Footings.Count - 1
+                    For nF = 0 To CountryLookup.DesignSections(sectionIndex).Footings.Count - 1
 
-                        Dim kw = DesignSections(sectionIndex).Footings(nF)
+                        Dim kw = CountryLookup.DesignSections(sectionIndex).Footings(nF)
 
-                        If kw.IsActive(DesignSections(sectionIndex).CurrentStage) Then
+                        If kw.IsActive(CountryLookup.DesignSections(sectionIndex).CurrentStage) Then
 
 
                             If kw.BaseSoil.IsDetected(mousePoint.X, mousePoint.Y) Then
@@ -1004,11 +1004,11 @@ Public Class FRM_DrawPlanNew
                 ot = lh.Count
                 If ot = 0 Then
                     Try
-                        For nF = 0 To DesignSections(sectionIndex).Footings.Count - 1
+                        For nF = 0 To CountryLookup.DesignSections(sectionIndex).Footings.Count - 1
 
-                            Dim kw = DesignSections(sectionIndex).Footings(nF)
+                            Dim kw = CountryLookup.DesignSections(sectionIndex).Footings(nF)
 
-                            If kw.IsActive(DesignSections(sectionIndex).CurrentStage) Then
+                            If kw.IsActive(CountryLookup.DesignSections(sectionIndex).CurrentStage) Then
 
                                 If kw.BaseSoil.IsDetected(mousePoint.X, mousePoint.Y) Then
 
@@ -1034,9 +1034,9 @@ Public Class FRM_DrawPlanNew
                 Try
                     For nF = 0 To FootingModule.Footings.Count - 1
 
-                        If FootingModule.Footings(nF).IsActive(DesignSections(sectionIndex).CurrentStage) Then
+                        If FootingModule.Footings(nF).IsActive(CountryLookup.DesignSections(sectionIndex).CurrentStage) Then
 
-                            If FootingModule.Footings(nF).DetectPlan(cursorX, cursorY, DesignSections(sectionIndex).CurrentStage) Then
+                            If FootingModule.Footings(nF).DetectPlan(cursorX, cursorY, CountryLookup.DesignSections(sectionIndex).CurrentStage) Then
 
                                 kC = "Footing No is:" & nF & " of " & FootingModule.Footings(nF).Name
 
@@ -1112,7 +1112,7 @@ Public Class FRM_DrawPlanNew
         Try
             If isProjectPlan = False Then
                 'Do not draw that in the whole project, only on the different project
-                For Each it In DesignSections(sectionIndex).Footings
+                For Each it In CountryLookup.DesignSections(sectionIndex).Footings
 
                     If it.BaseSoil.IsDetected(mousePoint.X, mousePoint.Y) Then
                         g.DrawPath(myPen, it.BaseSoil.Path)
@@ -1154,7 +1154,7 @@ Public Class FRM_DrawPlanNew
         If isProjectPlan = False Then
             If (footingIds.Count > 0) Then
                 For i = 0 To footingIds.Count - 1
-                    sk = sk & "   " & DesignSections(sectionIndex).Footings(footingIds(i)).Name
+                    sk = sk & "   " & CountryLookup.DesignSections(sectionIndex).Footings(footingIds(i)).Name
                 Next
             End If
         End If
@@ -1249,7 +1249,7 @@ Public Class FRM_DrawPlanNew
         If DeepCommandManager.IsActive(Cmd_ExtLineFootid) Then
             Dim SectionIndex As Integer = 0
 
-            Dim ds = DesignSections(sectionIndex)
+            Dim ds = CountryLookup.DesignSections(sectionIndex)
 
             If ds.Footings.Count = 0 Then
                 ds.Footings.Add(New FootingModule.Footing(True))
@@ -1306,10 +1306,10 @@ Public Class FRM_DrawPlanNew
             nodeIds = CType(PlanRenderer2.DetectNodes3D(PlanRenderer2.Nodes3D, mousePoint.X, mousePoint.Y, selectionChanged), Integer())
 
             If nodeIds IsNot Nothing Then pk += nodeIds.GetUpperBound(0) + 1
-            footingIds = DetectListOfFootings(DesignSections(sectionIndex))
+            footingIds = DetectListOfFootings(CountryLookup.DesignSections(sectionIndex))
             pk += footingIds.Count
             If (footingIds.Count > 0) Then
-                pileIds = DetectListOfPilesAtFooting(DesignSections(sectionIndex).Footings(footingIds(0)))
+                pileIds = DetectListOfPilesAtFooting(CountryLookup.DesignSections(sectionIndex).Footings(footingIds(0)))
                 pk += pileIds.Count
             End If
             detectedText = DetectionString3D(lineIds, areaIds, nodeIds, solidIds, groupIds, footingIds)
@@ -1338,7 +1338,7 @@ Public Class FRM_DrawPlanNew
             End If
 
             If pileIds IsNot Nothing AndAlso (pileIds.Count > 0 And footingIds.Count > 0) Then
-                Dim fok As FootingModule.Footing = DesignSections(sectionIndex).Footings(footingIds(0))
+                Dim fok As FootingModule.Footing = CountryLookup.DesignSections(sectionIndex).Footings(footingIds(0))
                 Dim foMn As FootingModule.FootingPile = fok.Piles(pileIds(0))
                 Dim nIopid As MsgBoxResult
                 nIopid = MsgBox("Are you sure you want to delete Pile :" & foMn.Element.Pile.Name, MsgBoxStyle.YesNo, AppTitle + "...Delete...Pile")
@@ -1431,7 +1431,7 @@ Public Class FRM_DrawPlanNew
             isDragging = False
 
 
-            Call PlanRenderer2.DetectPlan_MouseDown(DesignSections(sectionIndex).CurrentStage, mouseX, mouseY, DesignSections(sectionIndex).ProjectInfo, detectedKind, detectedFooting, detectedPile, detectedItem, False, sectionIndex, DesignSections(sectionIndex), mousePoint)
+            Call PlanRenderer2.DetectPlan_MouseDown(CountryLookup.DesignSections(sectionIndex).CurrentStage, mouseX, mouseY, CountryLookup.DesignSections(sectionIndex).ProjectInfo, detectedKind, detectedFooting, detectedPile, detectedItem, False, sectionIndex, CountryLookup.DesignSections(sectionIndex), mousePoint)
 
             'This Sub will determine all variables which identify the clicked object    
             Select Case detectedKind
@@ -1440,7 +1440,7 @@ Public Class FRM_DrawPlanNew
 
                     If detectedFooting >= 0 Then
 
-                        FootingModule.FootingOptimizeReinforcement(DesignSections(), detectedFooting, sectionIndex, Project3D)
+                        FootingModule.FootingOptimizeReinforcement(CountryLookup.DesignSections(), detectedFooting, sectionIndex, CountryLookup.Project3D)
 
                         Refresh()
                     Else

@@ -35,8 +35,8 @@ Public Class FRM_EditLineLoad
         InitFormLocale()
         ' Add any initialization after the InitializeComponent() call.
         nSectionCur = nSectionCur1
-        UpdateMyUnits(DesignSections(nSectionCur).Geometry)
-        TempLP = DesignSections(nSectionCur).LineLoads(MyCurrentLP)
+        UpdateMyUnits(CountryLookup.DesignSections(nSectionCur).Geometry)
+        TempLP = CountryLookup.DesignSections(nSectionCur).LineLoads(MyCurrentLP)
 
         If TempLP.name = "" Then
             TempLP.name = CStr("")
@@ -47,8 +47,8 @@ Public Class FRM_EditLineLoad
 
         If Not TempLP.IsOnWall Then
             'not on wall
-            Xmin = DesignSections(nSectionCur).GroundProfile.Xmin
-            Xmax = DesignSections(nSectionCur).GroundProfile.Xmax
+            Xmin = CountryLookup.DesignSections(nSectionCur).GroundProfile.Xmin
+            Xmax = CountryLookup.DesignSections(nSectionCur).GroundProfile.Xmax
             XTextBox.Enabled = True
         End If
 
@@ -64,8 +64,8 @@ Public Class FRM_EditLineLoad
 
         If Not TempLP.IsOnWall Then
             'not on wall
-            Ymin = DesignSections(nSectionCur).ProjectInfo.Bottom
-            Ymax = DesignSections(nSectionCur).ProjectInfo.Top
+            Ymin = CountryLookup.DesignSections(nSectionCur).ProjectInfo.Bottom
+            Ymax = CountryLookup.DesignSections(nSectionCur).ProjectInfo.Top
         End If
 
         If TempLP.IsSurface Then
@@ -78,7 +78,7 @@ Public Class FRM_EditLineLoad
 
         SurfaceCheck.Checked = TempLP.IsSurface
 
-        ToStageBox.Text = CStr(DesignSections(nSectionCur).Nstages)
+        ToStageBox.Text = CStr(CountryLookup.DesignSections(nSectionCur).Nstages)
         ActiveCheck.Checked = TempLP.IsActive(MyStage)
         CutOffCheck.Checked = TempLP.CutOffAboveElevation
 
@@ -90,8 +90,8 @@ Public Class FRM_EditLineLoad
         Me.ShowDialog()
         If GetValues Then
             '
-            GetLineLoadForm(DesignSections(nSectionCur).LineLoads(MyCurrentLP), MyStage)
-            ExamineAllLinks(nSectionCur, DesignSections())
+            GetLineLoadForm(CountryLookup.DesignSections(nSectionCur).LineLoads(MyCurrentLP), MyStage)
+            SummaryTableBuilder.ExamineAllLinks(nSectionCur, CountryLookup.DesignSections())
 
         End If
         MyBase.Dispose()
@@ -185,7 +185,7 @@ Public Class FRM_EditLineLoad
             number = CInt(sender.Text)
             sender.Text = number
             Dim NumStageMax As Integer = CInt(ToStageBox.Text)
-            NumStageMax = Math.Max(NumStageMax, DesignSections(nSectionCur).Nstages)
+            NumStageMax = Math.Max(NumStageMax, CountryLookup.DesignSections(nSectionCur).Nstages)
             Dim NumStageMin As Integer = 0
             If (number < NumStageMin Or number > NumStageMax) Then
                 Throw New Exception("Enter a value between " & NumStageMin & " and " & NumStageMax)
@@ -207,7 +207,7 @@ Public Class FRM_EditLineLoad
             Dim number As Integer
             number = CInt(sender.Text)
             sender.Text = number
-            Dim NumStageMax As Integer = DesignSections(nSectionCur).Nstages
+            Dim NumStageMax As Integer = CountryLookup.DesignSections(nSectionCur).Nstages
             Dim NumStageMin As Integer = CInt(FromStageBox.Text)
             NumStageMin = Math.Max(0, NumStageMin)
             If (number < NumStageMin Or number > NumStageMax) Then
@@ -275,9 +275,9 @@ Public Class FRM_EditLineLoad
       Dim MyResult As Integer
 
 
-      If IsCalculated Then
+      If UnitConversions.IsCalculated Then
 
-         If StageCount = 1 Then
+         If UnitConversions.StageCount = 1 Then
             MyResult = MsgBox("Saving data " & System.Environment.NewLine & " This will invalidate all results", MsgBoxStyle.OkCancel, AppTitle & ", Prestations")
          Else
             MyResult = MsgBox("Saving data " & System.Environment.NewLine & " This will reset all previous results", MsgBoxStyle.OkCancel, AppTitle & ", Saving data")
@@ -286,14 +286,14 @@ Public Class FRM_EditLineLoad
 
                 GetValues = True
 
-                DesignSections(nSectionCur).IsCalculated = False
-                DesignSections(nSectionCur).Stages(DesignSections(nSectionCur).CurrentStage).IsCalculated = False
+                CountryLookup.DesignSections(nSectionCur).IsCalculated = False
+                CountryLookup.DesignSections(nSectionCur).Stages(CountryLookup.DesignSections(nSectionCur).CurrentStage).IsCalculated = False
             Else
             End If
       Else
             GetValues = True
         End If
-        ResetALLDesignSections(DesignSections())
+        SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections())
         Me.Hide()
 
     End Sub
@@ -327,7 +327,7 @@ Public Class FRM_EditLineLoad
         If PointRadio.Checked Then
 
 
-         For k = 0 To DesignSections(nSectionCur).Nstages
+         For k = 0 To CountryLookup.DesignSections(nSectionCur).Nstages
             R.PxLoads(k) = CDbl(PxTextBox.Text)
             R.PzLoads(k) = CDbl(PzTextBox.Text)
          Next k
@@ -335,7 +335,7 @@ Public Class FRM_EditLineLoad
       If RangeRadio.Checked Then
 
          'Prestation from top to bottom
-         For k = CInt(FromStageBox.Text) To Math.Min(CInt(ToStageBox.Text), DesignSections(nSectionCur).Stages.Count - 1)
+         For k = CInt(FromStageBox.Text) To Math.Min(CInt(ToStageBox.Text), CountryLookup.DesignSections(nSectionCur).Stages.Count - 1)
             R.PxLoads(k) = CDbl(PxTextBox.Text)
             R.PzLoads(k) = CDbl(PzTextBox.Text)
          Next
@@ -348,14 +348,14 @@ Public Class FRM_EditLineLoad
 
         If SurfaceCheck.Checked Then
             R.IsSurface = True
-            AdjustSurfaceLineLoad(R, DesignSections(nSectionCur).Stages, DesignSections(nSectionCur))
+            SummaryTableBuilder.AdjustSurfaceLineLoad(R, CountryLookup.DesignSections(nSectionCur).Stages, CountryLookup.DesignSections(nSectionCur))
 
         Else
             R.IsSurface = False
 
             If PointRadio.Checked Then
 
-                For k = 0 To DesignSections(nSectionCur).Nstages
+                For k = 0 To CountryLookup.DesignSections(nSectionCur).Nstages
                     R.ZPositions(k) = CDbl(ZTextBox.Text)
                 Next k
             End If
@@ -363,7 +363,7 @@ Public Class FRM_EditLineLoad
 
 
                 'Prestation from top to bottom
-                For k = CInt(FromStageBox.Text) To Math.Min(CInt(ToStageBox.Text), DesignSections(nSectionCur).Stages.Count - 1)
+                For k = CInt(FromStageBox.Text) To Math.Min(CInt(ToStageBox.Text), CountryLookup.DesignSections(nSectionCur).Stages.Count - 1)
                     R.ZPositions(k) = CDbl(ZTextBox.Text)
                 Next
             End If

@@ -64,7 +64,7 @@ Public Class FRM_EditSurfaceLoad
             Dim myP As Integer = a.Text
             a.Text = myP
             Dim Mystage2 As Integer = Me.ToStageTextBox.Text
-            Mystage2 = Math.Min(Mystage2, DesignSections(myStageParent).Nstages)
+            Mystage2 = Math.Min(Mystage2, CountryLookup.DesignSections(myStageParent).Nstages)
             Dim mystage1 As Integer = 1
             If myP < mystage1 Or myP > Mystage2 Then
                 Throw New Exception("Stage must be between: " & CStr(mystage1) & " and: " & CStr(Mystage2))
@@ -83,7 +83,7 @@ Public Class FRM_EditSurfaceLoad
             ValidatePositiveNumber(a)
             Dim myP As Integer = a.Text
             a.Text = myP
-            Dim Mystage2 As Integer = DesignSections(myStageParent).Nstages
+            Dim Mystage2 As Integer = CountryLookup.DesignSections(myStageParent).Nstages
             Dim mystage1 As Integer = Me.FromStageTextBox.Text
             mystage1 = Math.Max(1, mystage1)
             If myP < mystage1 Or myP > Mystage2 Then
@@ -174,9 +174,9 @@ Public Class FRM_EditSurfaceLoad
 
     Private Sub BTNOk_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles OkButton.Click
 
-        If IsCalculated Then
+        If UnitConversions.IsCalculated Then
             Dim Resp As Integer
-            If StageCount = 0 Then
+            If UnitConversions.StageCount = 0 Then
                 Resp = MsgBox("Existing results will be deleted." & _
                               vbCrLf & "Once deleted, they cannot be recovered." & _
                               vbCrLf & vbCrLf & _
@@ -192,8 +192,8 @@ Public Class FRM_EditSurfaceLoad
             End If
             If Resp = vbYes Then
                 GetValues = True
-                IsCalculated = False
-                DesignSections(myStageParent).Stages(DesignSections(myStageParent).CurrentStage).IsCalculated = False
+                UnitConversions.IsCalculated = False
+                CountryLookup.DesignSections(myStageParent).Stages(CountryLookup.DesignSections(myStageParent).CurrentStage).IsCalculated = False
             End If
         Else
             GetValues = True
@@ -213,25 +213,25 @@ Public Class FRM_EditSurfaceLoad
         InitializeComponent()
         InitFormLocale()
         myStageParent = nSectionCur1
-        myStageParent = GetMyDSparent(DesignSections, myStageParent)
-        UpdateMyUnits(DesignSections(myStageParent).Geometry)
+        myStageParent = GetMyDSparent(MOD_3D_Project.DesignSections, myStageParent)
+        UpdateMyUnits(CountryLookup.DesignSections(myStageParent).Geometry)
         UpdateLoadTypes(Me.LoadTypeCombo)
-        tmp = DesignSections(myStageParent).Surcharges(MyCurrentSP)
+        tmp = CountryLookup.DesignSections(myStageParent).Surcharges(MyCurrentSP)
         Me.AllStagesRadio.Text = Me.AllStagesRadio.Text & " " & CStr(MyStage)
         If tmp.Name = "" Then tmp.Name = "Surcharge"
         Me.NameTextBox.Text = tmp.Name
-        Dim nWall As Integer = DesignSections(nSectionCur1).Surcharges(MyCurrentSP).WallIndex
+        Dim nWall As Integer = CountryLookup.DesignSections(nSectionCur1).Surcharges(MyCurrentSP).WallIndex
         If Not tmp.IsOnWall Then
-            Xup = DesignSections(myStageParent).GroundProfile.Xmin
-            Xdw = DesignSections(myStageParent).GroundProfile.Xmax
+            Xup = CountryLookup.DesignSections(myStageParent).GroundProfile.Xmin
+            Xdw = CountryLookup.DesignSections(myStageParent).GroundProfile.Xmax
             KeepFromWallCheck.Checked = tmp.KeepBehindWall
             Try
                 KeepBehindTextBox.Text = tmp.TopElevation
             Catch
                 KeepBehindTextBox.Text = 0
             End Try
-            ZUp = DesignSections(myStageParent).GroundProfile.Ymax
-            zDw = DesignSections(myStageParent).GroundProfile.Ymin
+            ZUp = CountryLookup.DesignSections(myStageParent).GroundProfile.Ymax
+            zDw = CountryLookup.DesignSections(myStageParent).GroundProfile.Ymin
         End If
         X1TextBox.Text = tmp.X1
         Z1TextBox.Text = tmp.Stages(MyStage).Z1
@@ -250,7 +250,7 @@ Public Class FRM_EditSurfaceLoad
         StageX2TextBox.Text = tmp.Stages(MyStage).qX2
         StageZ2TextBox.Text = tmp.Stages(MyStage).qZ2
         SurfaceCheck.Checked = tmp.IsSurface
-        Me.ToStageTextBox.Text = DesignSections(myStageParent).Nstages
+        Me.ToStageTextBox.Text = CountryLookup.DesignSections(myStageParent).Nstages
         Me.IsActiveCheck.Checked = tmp.Stages(MyStage).IsActive
         Me.PermanentRadio.Checked = tmp.IsPermanent
         If tmp.IsOnWall Then
@@ -266,8 +266,8 @@ Public Class FRM_EditSurfaceLoad
 
         Me.ShowDialog()
         If Me.GetValues Then
-            GetSurchargeForm(DesignSections(myStageParent).Surcharges(MyCurrentSP), MyStage)
-            ExamineAllLinks(myStageParent, DesignSections)
+            GetSurchargeForm(CountryLookup.DesignSections(myStageParent).Surcharges(MyCurrentSP), MyStage)
+            SummaryTableBuilder.ExamineAllLinks(myStageParent, CountryLookup.DesignSections)
         End If
         Me.Dispose()
     End Sub
@@ -294,11 +294,11 @@ Public Class FRM_EditSurfaceLoad
         End If
         theSurcharge.X1 = X1TextBox.Text
         theSurcharge.X2 = X2TextBox.Text
-        DesignSections(myStageParent).Nstages = DesignSections(myStageParent).Stages.Count - 0
+        CountryLookup.DesignSections(myStageParent).Nstages = CountryLookup.DesignSections(myStageParent).Stages.Count - 0
         theSurcharge.Type = LoadTypeCombo.SelectedIndex
         If Me.AllStagesRadio.Checked Then
             'apply to all stages
-            For e = 1 To DesignSections(myStageParent).Nstages
+            For e = 1 To CountryLookup.DesignSections(myStageParent).Nstages
                 theSurcharge.Stages(e).qX1 = StageX1TextBox.Text
                 theSurcharge.Stages(e).qZ1 = StageZ1TextBox.Text
                 theSurcharge.Stages(e).qX2 = StageX2TextBox.Text
@@ -308,7 +308,7 @@ Public Class FRM_EditSurfaceLoad
         If Me.RangeStagesRadio.Checked Then
             'apply from to:
             Dim First As Integer = FromStageTextBox.Text
-            Dim Last As Integer = Math.Min(CInt(ToStageTextBox.Text), DesignSections(myStageParent).Nstages)
+            Dim Last As Integer = Math.Min(CInt(ToStageTextBox.Text), CountryLookup.DesignSections(myStageParent).Nstages)
             For e = First To Last
                 theSurcharge.Stages(e).qX1 = StageX1TextBox.Text
                 theSurcharge.Stages(e).qZ1 = StageZ1TextBox.Text
@@ -326,9 +326,9 @@ Public Class FRM_EditSurfaceLoad
         theSurcharge.IsSurface = SurfaceCheck.Checked
         theSurcharge.IsFieldSurcharge = FieldSurchargeCheck.Checked
         If SurfaceCheck.Checked Then
-            AdjustSurfaceSurcharge(theSurcharge, DesignSections(myStageParent).Stages, DesignSections(myStageParent))
+            SummaryTableBuilder.AdjustSurfaceSurcharge(theSurcharge, CountryLookup.DesignSections(myStageParent).Stages, CountryLookup.DesignSections(myStageParent))
         Else
-            For e = 1 To DesignSections(myStageParent).Stages.Count - 0
+            For e = 1 To CountryLookup.DesignSections(myStageParent).Stages.Count - 0
                 theSurcharge.Stages(e).Z1 = Z1TextBox.Text
                 theSurcharge.Stages(e).Z2 = Z2TextBox.Text
             Next
@@ -349,7 +349,7 @@ Public Class FRM_EditSurfaceLoad
             Dim tmp1 As Double = theSurcharge.X2
             theSurcharge.X2 = theSurcharge.X1
             theSurcharge.X1 = tmp1
-            For e = 1 To DesignSections(myStageParent).Nstages
+            For e = 1 To CountryLookup.DesignSections(myStageParent).Nstages
                 tmp1 = theSurcharge.Stages(e).Z2
                 theSurcharge.Stages(e).Z2 = theSurcharge.Stages(e).Z1
                 theSurcharge.Stages(e).Z1 = tmp1

@@ -11,33 +11,33 @@ Public Class FRM_FEM3D_soilStratigraphy
         Tabs.SizeMode = TabSizeMode.Fixed
 
         'BORINGS
-        For i As Integer = 1 To Project3D.Borings.Count - 1
-            BoringBox.Items.Add(Project3D.Borings(i).Name)
+        For i As Integer = 1 To CountryLookup.Project3D.Borings.Count - 1
+            BoringBox.Items.Add(CountryLookup.Project3D.Borings(i).Name)
         Next
 
-        BoringBox.SelectedIndex = Project3D.ej.BoringIndex - 1
-        StratigraphyTypeBox.SelectedIndex = Project3D.ej.StratigraphyType
-        RestructureTypeBox.SelectedIndex = Project3D.ej.RestructureType
-        ExtrapolationTypeBox.SelectedIndex = Project3D.ej.ExtrapolationType
+        BoringBox.SelectedIndex = CountryLookup.Project3D.ej.BoringIndex - 1
+        StratigraphyTypeBox.SelectedIndex = CountryLookup.Project3D.ej.StratigraphyType
+        RestructureTypeBox.SelectedIndex = CountryLookup.Project3D.ej.RestructureType
+        ExtrapolationTypeBox.SelectedIndex = CountryLookup.Project3D.ej.ExtrapolationType
 
     End Sub
 
     Private Sub BTN_ok_Click(sender As Object, e As EventArgs) Handles OkButton.Click
         If StratigraphyTypeBox.SelectedIndex = 0 Then
-            Project3D.ej.StratigraphyType = 0
-            Project3D.ej.BoringIndex = BoringBox.SelectedIndex + 1
-            Project3D.ej.AdjustBoringToMax()
-            Project3D.update3DFEM(22)
+            CountryLookup.Project3D.ej.StratigraphyType = 0
+            CountryLookup.Project3D.ej.BoringIndex = BoringBox.SelectedIndex + 1
+            CountryLookup.Project3D.ej.AdjustBoringToMax()
+            CountryLookup.Project3D.update3DFEM(22)
 
         ElseIf StratigraphyTypeBox.SelectedIndex = 1 Then
-            Project3D.ej.StratigraphyType = 1
+            CountryLookup.Project3D.ej.StratigraphyType = 1
 
-            Project3D.ej.GEOmodel = New geologicalModel3D(Project3D, Project3D.Borings, ExtrapolationTypeBox.SelectedIndex, RestructureTypeBox.SelectedIndex)
-            Project3D.ej.RestructureType = RestructureTypeBox.SelectedIndex
-            Project3D.ej.ExtrapolationType = ExtrapolationTypeBox.SelectedIndex
+            CountryLookup.Project3D.ej.GEOmodel = New geologicalModel3D(CountryLookup.Project3D, CountryLookup.Project3D.Borings, ExtrapolationTypeBox.SelectedIndex, RestructureTypeBox.SelectedIndex)
+            CountryLookup.Project3D.ej.RestructureType = RestructureTypeBox.SelectedIndex
+            CountryLookup.Project3D.ej.ExtrapolationType = ExtrapolationTypeBox.SelectedIndex
 
-            Project3D.ej.GEOmodel.CreateVolumes()
-            Project3D.update3DFEM(22)
+            CountryLookup.Project3D.ej.GEOmodel.CreateVolumes()
+            CountryLookup.Project3D.update3DFEM(22)
 
         End If
 
@@ -46,21 +46,21 @@ Public Class FRM_FEM3D_soilStratigraphy
     End Sub
 
     Private Sub BTN_cancel_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
-        Project3D.ej.AdjustBoringToMax()
+        CountryLookup.Project3D.ej.AdjustBoringToMax()
         Me.Close()
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles CheckBoringsButton.Click
         Dim st As New LayerData(BoringBox.SelectedIndex + 1, 0, True, True)
         If st.GetVals = True Then
-            Project3D.update3DFEM(22)
+            CountryLookup.Project3D.update3DFEM(22)
         End If
         Dim selIndex As Integer = BoringBox.SelectedIndex
         BoringBox.Items.Clear()
-        For i As Integer = 1 To Project3D.Borings.Count - 1
-            BoringBox.Items.Add(Project3D.Borings(i).Name)
+        For i As Integer = 1 To CountryLookup.Project3D.Borings.Count - 1
+            BoringBox.Items.Add(CountryLookup.Project3D.Borings(i).Name)
         Next
-        BoringBox.SelectedIndex = Math.Min(selIndex, Project3D.Borings.Count - 1)
+        BoringBox.SelectedIndex = Math.Min(selIndex, CountryLookup.Project3D.Borings.Count - 1)
 
     End Sub
 

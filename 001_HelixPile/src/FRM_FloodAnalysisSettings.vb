@@ -6,9 +6,9 @@ Public Class FRM_FloodAnalysisSettings
                   ByRef stageIndex As Integer)
         InitializeComponent()
         UpdateUnits(design.ProjectInfo)
-        UpdateStageListComboBox(design.Stages, SingleStageCombo)
-        UpdateStageListComboBox(design.Stages, StartStageCombo)
-        UpdateStageListComboBox(design.Stages, EndStageCombo)
+        StageListHelpers.UpdateStageListComboBox(design.Stages, SingleStageCombo)
+        StageListHelpers.UpdateStageListComboBox(design.Stages, StartStageCombo)
+        StageListHelpers.UpdateStageListComboBox(design.Stages, EndStageCombo)
         UpdateFRM(design.Stages(stageIndex).FloodSettings)
         StageSelectCombo.Items.Add("Use these settings also when importing from excel as default.")
         StageSelectCombo.SelectedIndex = 0

@@ -31,7 +31,7 @@ Public Class FRM_Geotextiles
         InitFormLocale()
         'Store to the Global variable of the form. Geometric Properties
         NsectionCur = NsectionCur1
-        With Project3D
+        With CountryLookup.Project3D
 
             If .GeoTextiles.Count = 0 Then
                 'DisableForms
@@ -101,7 +101,7 @@ Public Class FRM_Geotextiles
         UnitLabelTop.Text = mytext
         UnitLabelLeft.Text = mytext
 
-        If Project3D.GeneralInfo.UnitSystem = 1 Then
+        If CountryLookup.Project3D.GeneralInfo.UnitSystem = 1 Then
             UnitSystemLabel.Text = "kN/m"
         Else
             UnitSystemLabel.Text = "lb/ft"
@@ -168,9 +168,9 @@ Public Class FRM_Geotextiles
     End Sub
 
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles OkButton.Click
-        If IsCalculated Then
+        If UnitConversions.IsCalculated Then
             Dim answer As Integer
-            If StageCount = 1 Then
+            If UnitConversions.StageCount = 1 Then
                 answer = MsgBox("Warning, the section has been calculate. If you change the relative terrain geometry the results may be incorrect or missing." & vbCrLf & vbCrLf _
                             & "Would you like to continue", MsgBoxStyle.OkCancel, AppTitle & " - HP")
             Else
@@ -181,7 +181,7 @@ Public Class FRM_Geotextiles
                 GetValues = True
                 ' NEW CODE RESET STAGE TO ONE
 
-                With Project3D
+                With CountryLookup.Project3D
                     .DesignSections(NsectionCur).IsCalculated = False
                     .DesignSections(NsectionCur).Stages(.DesignSections(NsectionCur).CurrentStage).IsCalculated = False
                 End With
@@ -206,7 +206,7 @@ Public Class FRM_Geotextiles
 
         Dim i As Integer
         Dim myTBindex As Integer = SteelStrapList.Count - 1
-        With Project3D
+        With CountryLookup.Project3D
             'Update Values
             .GeoTextiles.Clear()
             For i = 0 To myTBindex

@@ -19,7 +19,7 @@ Partial Public Class FRM_Helical
 
     Private Sub TXT_A_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles PipeNameBox.Validating, PerTextBox.Validating
         Try
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -53,7 +53,7 @@ Partial Public Class FRM_Helical
 
     Private Sub TXT_Dp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles DpBox.Validating
         Try
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -77,7 +77,7 @@ Partial Public Class FRM_Helical
     Private Sub TXT_tp_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TpBox.Validating
         Try
             Dim pix As Integer = SectionList.SelectedIndex
-            ValidateNumber(sender, 0.0, BinaryResources.GetDouble(17) * _sections(pix).PipeDiameter, GeneralInfo.d)
+            UnitConversions.ValidateNumber(sender, 0.0, BinaryResources.GetDouble(17) * _sections(pix).PipeDiameter, MOD_3D_Project.GeneralInfo.d)
         Catch ex As Exception
             e.Cancel = True
             ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -98,7 +98,7 @@ Partial Public Class FRM_Helical
     Private Sub TXT_Apipe_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles PipeNameBox.Validating
         Try
             Dim pix As Integer = SectionList.SelectedIndex
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -120,7 +120,7 @@ Partial Public Class FRM_Helical
                                                                                                                SxBox.Validating, ZxBox.Validating, JBox.Validating, IxxTextBox.Validating
         Try
             Dim pix As Integer = SectionList.SelectedIndex
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -188,7 +188,7 @@ Partial Public Class FRM_Helical
     Private Sub TXT_Ty_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TelasticBox.Validating, TplasticBox.Validating
         Try
             Dim pix As Integer = SectionList.SelectedIndex
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             ValidationErrors.SetError(CType(sender, Control), ex.Message)
@@ -212,7 +212,7 @@ Partial Public Class FRM_Helical
     Private Sub TXT_Qshaft_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles QtensionBox.Validating, QsBox.Validating, ShaftBox.Validating, ShaftTextBox.Validating
         Try
             Dim pix As Integer = SectionList.SelectedIndex
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             ValidationErrors.SetError(CType(sender, Control), ex.Message)

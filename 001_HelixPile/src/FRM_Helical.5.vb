@@ -13,10 +13,10 @@ Partial Public Class FRM_Helical
             Dim response As MsgBoxResult = MsgBox("Helix Diameter (Dh) has been changed." & vbNewLine & "The area of the helix should be recalculated", MsgBoxStyle.YesNo, "Helix Pile Options have been changed")
 
             If response = MsgBoxResult.Yes Then
-                _sections(id).Helices(_pointIndex).AhelixEffective = Math.PI * ((GeneralInfo.Abar ^ 2) * ((_sections(id).Helices(_pointIndex).Dh ^ 2) - (_sections(id).PipeDiameter ^ 2)))
+                _sections(id).Helices(_pointIndex).AhelixEffective = Math.PI * ((MOD_3D_Project.GeneralInfo.Abar ^ 2) * ((_sections(id).Helices(_pointIndex).Dh ^ 2) - (_sections(id).PipeDiameter ^ 2)))
 
-                Dim _nd As Integer = GeneralInfo.ndec + 1
-                If GeneralInfo.UnitSystem > 1 Then
+                Dim _nd As Integer = MOD_3D_Project.GeneralInfo.ndec + 1
+                If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then
                     _nd = _nd + 2
                 End If
 
@@ -36,7 +36,7 @@ Partial Public Class FRM_Helical
             Dim ub As Double = 6.0 * _sections(id).PipeDiameter
 
             'Validating input value
-            ValidateNumber(sender, lb, ub, Project3D.GeneralInfo.d)
+            UnitConversions.ValidateNumber(sender, lb, ub, MOD_3D_Project.Project3D.GeneralInfo.d)
             '=====================================================================================
         Catch ex As Exception
             e.Cancel = True
@@ -62,7 +62,7 @@ Partial Public Class FRM_Helical
             Dim ub As Double = 2 * _sections(id).Helices(_pointIndex).Dh
 
             'Validating input value
-            ValidateNumber(sender, lb, ub, Project3D.GeneralInfo.d)
+            UnitConversions.ValidateNumber(sender, lb, ub, MOD_3D_Project.Project3D.GeneralInfo.d)
             '=====================================================================================
         Catch ex As Exception
             e.Cancel = True
@@ -85,24 +85,24 @@ Partial Public Class FRM_Helical
             'Set bounds
             Dim lb As Double = 5
             Dim ub As Double = 50
-            If GeneralInfo.UnitSystem > 1 Then
+            If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then
                 ub = 155
                 lb = 15
-                ub = ub * L_Unit(1).L / L_Unit(GeneralInfo.UnitSystem - 1).L
-                lb = lb * L_Unit(1).L / L_Unit(GeneralInfo.UnitSystem - 1).L
+                ub = ub * L_Unit(1).L / L_Unit(MOD_3D_Project.GeneralInfo.UnitSystem - 1).L
+                lb = lb * L_Unit(1).L / L_Unit(MOD_3D_Project.GeneralInfo.UnitSystem - 1).L
             End If
 
             'Validating input value
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             Dim UserValue As Double = sender.Text
             If lb > UserValue Then
-                Dim response As MsgBoxResult = MsgBox("The value of " & lb & " " & GeneralInfo.pan & " for the spacing is recommended" & vbNewLine & "Do you want to change it?", MsgBoxStyle.YesNo, "Helix Pile Options have been changed")
+                Dim response As MsgBoxResult = MsgBox("The value of " & lb & " " & MOD_3D_Project.GeneralInfo.pan & " for the spacing is recommended" & vbNewLine & "Do you want to change it?", MsgBoxStyle.YesNo, "Helix Pile Options have been changed")
                 If response = MsgBoxResult.Yes Then
                     sender.Text = lb
                 End If
             End If
             If ub < UserValue Then
-                Dim response As MsgBoxResult = MsgBox("The value of " & ub & " " & GeneralInfo.pan & " for the spacing is recommended" & vbNewLine & "Do you want to change it?", MsgBoxStyle.YesNo, "Helix Pile Options have been changed")
+                Dim response As MsgBoxResult = MsgBox("The value of " & ub & " " & MOD_3D_Project.GeneralInfo.pan & " for the spacing is recommended" & vbNewLine & "Do you want to change it?", MsgBoxStyle.YesNo, "Helix Pile Options have been changed")
                 If response = MsgBoxResult.Yes Then
                     sender.Text = ub
                 End If
@@ -126,7 +126,7 @@ Partial Public Class FRM_Helical
         Try
 
             'Validating input value
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             ValidationErrors.SetError(sender, ex.Message)
@@ -149,24 +149,24 @@ Partial Public Class FRM_Helical
             'Set bounds
             Dim lb As Double = 2
             Dim ub As Double = 7
-            If GeneralInfo.UnitSystem > 1 Then
+            If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then
                 ub = 217
                 lb = 31
-                ub = ub * L_Unit(1).L / L_Unit(GeneralInfo.UnitSystem - 1).L
-                lb = lb * L_Unit(1).L / L_Unit(GeneralInfo.UnitSystem - 1).L
+                ub = ub * L_Unit(1).L / L_Unit(MOD_3D_Project.GeneralInfo.UnitSystem - 1).L
+                lb = lb * L_Unit(1).L / L_Unit(MOD_3D_Project.GeneralInfo.UnitSystem - 1).L
             End If
 
             'Validating input value
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             Dim UserValue As Double = sender.Text
             If lb > UserValue Then
-                Dim response As MsgBoxResult = MsgBox("The value of " & lb & " " & GeneralInfo.pan & " for the initial offset is recommended" & vbNewLine & "Do you want to change it?", MsgBoxStyle.YesNo, "Helix Pile Options have been changed")
+                Dim response As MsgBoxResult = MsgBox("The value of " & lb & " " & MOD_3D_Project.GeneralInfo.pan & " for the initial offset is recommended" & vbNewLine & "Do you want to change it?", MsgBoxStyle.YesNo, "Helix Pile Options have been changed")
                 If response = MsgBoxResult.Yes Then
                     sender.Text = lb
                 End If
             End If
             If ub < UserValue Then
-                Dim response As MsgBoxResult = MsgBox("The value of " & ub & " " & GeneralInfo.pan & " for the initial offset is recommended" & vbNewLine & "Do you want to change it?", MsgBoxStyle.YesNo, "Helix Pile Options have been changed")
+                Dim response As MsgBoxResult = MsgBox("The value of " & ub & " " & MOD_3D_Project.GeneralInfo.pan & " for the initial offset is recommended" & vbNewLine & "Do you want to change it?", MsgBoxStyle.YesNo, "Helix Pile Options have been changed")
                 If response = MsgBoxResult.Yes Then
                     sender.Text = ub
                 End If
@@ -198,7 +198,7 @@ Partial Public Class FRM_Helical
             Dim lb As Double = 2
 
             'Validating input value
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
 
             Dim UserValue As Integer = sender.Text
             UserValue = Math.Round(UserValue, 0)
@@ -234,7 +234,7 @@ Partial Public Class FRM_Helical
             Dim id As Integer = SectionList.SelectedIndex
             'Validate the input value=============================================================
             'Validating input value
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             ValidationErrors.SetError(sender, ex.Message)

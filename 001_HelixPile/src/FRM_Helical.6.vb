@@ -7,7 +7,7 @@ Partial Public Class FRM_Helical
         Try
             Dim j As Integer = SectionList.SelectedIndex
 
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
 
         Catch ex As Exception
             e.Cancel = True
@@ -71,7 +71,7 @@ Partial Public Class FRM_Helical
         End Try
     End Sub
     Private Sub BTNOk_Click(sender As Object, e As System.EventArgs) Handles OkButton.Click
-        If IsCalculated = True Then
+        If UnitConversions.IsCalculated = True Then
             Dim k As Integer
             If AppState.StageCount = 1 Then k = CInt(MsgBox("" & "new tiebacks", MsgBoxStyle.OkCancel, AppState.AppTitle & "")) Else k = CInt(MsgBox("new" & "s will not be saved ", MsgBoxStyle.OkCancel, AppState.AppTitle & ""))
             If k = vbOK Then
@@ -219,7 +219,7 @@ Partial Public Class FRM_Helical
         Try
             Select Case iH
                 Case DhC
-                    ValidatePositiveNumber(s)
+                    UnitConversions.ValidatePositiveNumber(s)
                     Dim Old As Double = Me._sections(j).Helices(i).HelixDiameter
                     Me._sections(j).Helices(i).HelixDiameter = CDbl(s)
                     If CDbl(s) <> Old Then
@@ -231,7 +231,7 @@ Partial Public Class FRM_Helical
                     End If
                 Case BC
                     Dim Old As Double = Me._sections(j).Helices(i).Width
-                    ValidatePositiveNumber(s)
+                    UnitConversions.ValidatePositiveNumber(s)
                     Me._sections(j).Helices(i).Width = CDbl(s)
                     If CDbl(s) <> Old Then
                         If CInt(MsgBox("", CType(NumericConstants.GetInt(15), MsgBoxStyle), AppState.AppTitle & "")) = NumericConstants.GetInt(17) Then
@@ -242,7 +242,7 @@ Partial Public Class FRM_Helical
                     End If
                 Case BextC
                     Dim Old As Double = Me._sections(j).Helices(i).Bext
-                    ValidatePositiveNumber(s)
+                    UnitConversions.ValidatePositiveNumber(s)
                     Me._sections(j).Helices(i).Bext = CDbl(s)
                     If CDbl(s) <> Old Then
                         If CInt(MsgBox("", CType(NumericConstants.GetInt(15), MsgBoxStyle), AppState.AppTitle & "")) = NumericConstants.GetInt(17) Then
@@ -252,16 +252,16 @@ Partial Public Class FRM_Helical
                         End If
                     End If
                 Case SC
-                    ValidatePositiveNumber(s)
+                    UnitConversions.ValidatePositiveNumber(s)
                     Me._sections(j).Helices(i).Spacing = CDbl(s)
                 Case ThC
-                    ValidatePositiveNumber(s)
+                    UnitConversions.ValidatePositiveNumber(s)
                     Me._sections(j).Helices(i).HelixThickness = CDbl(s)
                 Case AheffC
-                    ValidatePositiveNumber(s)
+                    UnitConversions.ValidatePositiveNumber(s)
                     Me._sections(j).Helices(i).AhelixEffective = CDbl(s)
                 Case QsC
-                    ValidatePositiveNumber(s)
+                    UnitConversions.ValidatePositiveNumber(s)
                     Me._sections(j).Helices(i).ShaftResistance = CDbl(s)
             End Select
         Catch ex As Exception

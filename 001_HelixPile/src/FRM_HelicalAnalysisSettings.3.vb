@@ -3,9 +3,9 @@ Partial Public Class FRM_HelicalAnalysisSettings
 
     Private Sub BTNOk_Click(a As Object, b As System.EventArgs) Handles OkButton.Click
         Dim strR As String
-        If IsCalculated Then
+        If UnitConversions.IsCalculated Then
             Dim G As Integer
-            If StageCount = 1 Then
+            If UnitConversions.StageCount = 1 Then
                 strR = NL + "Analysis results are not cleared with the new limiting methods."
                 strR += NL + "Uplift limits will be adjusted based on QSUs."
                 G = MsgBox(strR, MsgBoxStyle.OkCancel, AppTitle + " - Error Checking")
@@ -18,8 +18,8 @@ Partial Public Class FRM_HelicalAnalysisSettings
             Select Case G
                 Case MsgBoxResult.Ok
                     GetValues = True
-                    DesignSections(_currentPageIndex).IsCalculated = False
-                    DesignSections(_currentPageIndex).Stages(DesignSections(_currentPageIndex).CurrentStage).IsCalculated = False
+                    CountryLookup.DesignSections(_currentPageIndex).IsCalculated = False
+                    CountryLookup.DesignSections(_currentPageIndex).Stages(CountryLookup.DesignSections(_currentPageIndex).CurrentStage).IsCalculated = False
             End Select
         Else
             GetValues = True
@@ -96,10 +96,10 @@ Partial Public Class FRM_HelicalAnalysisSettings
         ' Tieback extraction  
         Call GetTiebackParam(_analysisSettings.Adhesion)
 
-        _analysisSettings.IntegrityTestSoilForPY(Project3D.Helix)
+        _analysisSettings.IntegrityTestSoilForPY(CountryLookup.Project3D.Helix)
 
 
-        _analysisSettings.CopyTo(gen, Project3D.GeneralInfo)
+        _analysisSettings.CopyTo(gen, CountryLookup.Project3D.GeneralInfo)
 
         If RockOptionCheck.Checked Then
             For p = 0 To S.GetNumberOfWalls
@@ -148,7 +148,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
     End Sub
     Private Sub TXT_FSgeo_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles FsGeoTextBox.Validating
         Try
-            ValidatePositiveNumber(a)
+            UnitConversions.ValidatePositiveNumber(a)
         Catch ex As Exception
             b.Cancel = True
             ValidationErrors.SetError(a, ex.Message)
@@ -268,7 +268,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
     End Sub
     Private Sub TXT_FmaxGEO_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles FmaxGeoBox.Validating
         Try
-            ValidatePositiveNumber(a)
+            UnitConversions.ValidatePositiveNumber(a)
         Catch ex As Exception
             b.Cancel = True
             ValidationErrors.SetError(a, ex.Message)
@@ -284,7 +284,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
     End Sub
     Private Sub TXT_FallGEO_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles FallGeoBox.Validating
         Try
-            ValidatePositiveNumber(a)
+            UnitConversions.ValidatePositiveNumber(a)
         Catch ex As Exception
             b.Cancel = True
             ValidationErrors.SetError(a, ex.Message)
@@ -302,7 +302,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
     Private Sub TXT_AllSTR_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles AllStrBox.Validating
         Dim Msg As String
         Try
-            ValidatePositiveNumber(a)
+            UnitConversions.ValidatePositiveNumber(a)
             Dim s As Double = CType(a, Object).Text
             If s > 44.0 Then Throw New System.Exception(NL + "Da parameter is too large. Expected 25 to 40 ksi.")
             If s > 5000 Then
@@ -367,7 +367,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
     Private Sub TXT_EMOD_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles EmodBox.Validating
 
         Try
-            ValidateNumber(a, 8.0, 443, "ksi")
+            UnitConversions.ValidateNumber(a, 8.0, 443, "ksi")
             Dim x As Double = CType(a, Object).text
             Dim msg As String
             If x > 85 Then
@@ -457,7 +457,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
     Private Sub Button1_Click(a As System.Object, b As System.EventArgs) Handles Button1.Click
         Dim f As New FRM_PileCriteria
         If f.GetVals Then
-            Call ResetALLDesignSections(DesignSections)
+            Call SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections)
             Call Update_PileAcceptanceCriteria(Me.CriteriaList, PileSettlementCriteria)
         End If
 
@@ -470,7 +470,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
     Private Sub BTN_DistrurbFactors_Click(a As System.Object, b As System.EventArgs) Handles DistributeFactorsButton.Click
         Dim f As New FRM_PlateDistrurbanceEffectsvb
         If f.GetVals Then
-            Call ResetALLDesignSections(DesignSections)
+            Call SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections)
         End If
 
     End Sub

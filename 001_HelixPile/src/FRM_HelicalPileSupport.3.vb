@@ -12,7 +12,7 @@ Partial Public Class FRM_HelicalPileSupport
         Elegant.Ui.RibbonLicenser.LicenseKey = "YOUR-RIBBON-LICENSE-KEY"
         InitializeComponent()
 
-        LayerThicknessColumn.HeaderText = LayerThicknessColumn.HeaderText + " (" + GeneralInfo.ProjectName + ")"
+        LayerThicknessColumn.HeaderText = LayerThicknessColumn.HeaderText + " (" + MOD_3D_Project.GeneralInfo.ProjectName + ")"
 
 
         Me.IsDirty = True
@@ -20,8 +20,8 @@ Partial Public Class FRM_HelicalPileSupport
 
         ColumnCount = MyStage
         RowCount = nSectionCur1
-        RowCount = GetMyDSparent(DesignSections(), RowCount)
-        Call UpdateMyUnits(DesignSections(RowCount).Geometry)
+        RowCount = GetMyDSparent(MOD_3D_Project.DesignSections(), RowCount)
+        Call UpdateMyUnits(CountryLookup.DesignSections(RowCount).Geometry)
 
         UpdateHelicalAnchorList()
 
@@ -31,13 +31,13 @@ Partial Public Class FRM_HelicalPileSupport
             ExtraBox.Items.Add(CodeTables.PileModel.GetDrilledInDescription(i))
         Next
 
-        DesignSections(RowCount).Anchors3(MyCurrentSP).Pile.Copy(HelixStart)
+        CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Pile.Copy(HelixStart)
         DefaultStatus = MyCurrentSP
-        SelectedRow = DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Pile.PileInstallMethod
-        ShaftLength = DesignSections(RowCount).ProjectInfo.Left
-        ShaftDiameter = DesignSections(RowCount).ProjectInfo.Right
-        If ShowWarnings = False Then SectionComboBox.Enabled = False
-        If ShowWarnings And EnableLogging = False Then
+        SelectedRow = CountryLookup.DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Pile.PileInstallMethod
+        ShaftLength = CountryLookup.DesignSections(RowCount).ProjectInfo.Left
+        ShaftDiameter = CountryLookup.DesignSections(RowCount).ProjectInfo.Right
+        If BeamDrawing.ShowWarnings = False Then SectionComboBox.Enabled = False
+        If BeamDrawing.ShowWarnings And UnitConversions.EnableLogging = False Then
             SectionComboBox.Enabled = False
             SectionComboBox.SelectedIndex = 1
             MainTabControl2.TabPages.Remove(FirstTabPage)
@@ -57,8 +57,8 @@ Partial Public Class FRM_HelicalPileSupport
         HelixEnd.BelledTbase = HelixStart.BelledTbase
         HelixEnd.UseBelledCaisson = HelixStart.UseBelledCaisson
 
-        If NonHelicalSections.Count = 0 Then
-            NonHelicalSections.Add(New CircularConcreteSection("#2 - 0.049 in"))
+        If CountryLookup.NonHelicalSections.Count = 0 Then
+            CountryLookup.NonHelicalSections.Add(New CircularConcreteSection("#2 - 0.049 in"))
         End If
 
         Call UpdateSectionLists()
@@ -82,25 +82,25 @@ Partial Public Class FRM_HelicalPileSupport
         End If
 
 
-        If StageCount = 0 Then
+        If PlanRenderer2.StageCount = 0 Then
             PileTypeComboBox.Items(0) = "5 mts."
             PileTypeComboBox.Items(1) = "2 ft"
         End If
         Me.Text = Me.Text + "Fase" + CStr(MyStage)
 
-        PitchValue = DesignSections(nSectionCur1).ProjectInfo.Top
-        ThicknessValue = DesignSections(nSectionCur1).ProjectInfo.Bottom
+        PitchValue = CountryLookup.DesignSections(nSectionCur1).ProjectInfo.Top
+        ThicknessValue = CountryLookup.DesignSections(nSectionCur1).ProjectInfo.Bottom
         PileTypeCombo.Items.Clear()
         For i = 2 To LookupStrings.GetUpperBound(0)
             PileTypeCombo.Items.Add(LookupStrings(i))
         Next
         Call UpdateFHWADFLTOpts()
 
-        UpdateSupportForm(HelixStart, MyStage, DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Results)
-        UpdateResults(DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Pile, MyStage, DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Results)
+        UpdateSupportForm(HelixStart, MyStage, CountryLookup.DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Results)
+        UpdateResults(CountryLookup.DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Pile, MyStage, CountryLookup.DesignSections(nSectionCur1).Anchors3(MyCurrentSP).Results)
         SelectedIndex = HelixStart.Index
 
-        If DesignSections.GetUpperBound(0) = 0 Then
+        If CountryLookup.DesignSections.GetUpperBound(0) = 0 Then
             GroutOptionCheckBox.Visible = False
         End If
         Me.ShowDialog()
@@ -108,61 +108,61 @@ Partial Public Class FRM_HelicalPileSupport
         ValuesAreChangedB = False
         If GetValues Then
             ValuesAreChangedB = True
-            Call GetSupport(DesignSections(RowCount).Anchors3(MyCurrentSP).Pile, MyStage)
+            Call GetSupport(CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Pile, MyStage)
 
 
-            If DesignSections(RowCount).Anchors3(MyCurrentSP).IsHelical Then DesignSections(RowCount).UpdateAllPlatePositions(True)
+            If CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).IsHelical Then CountryLookup.DesignSections(RowCount).UpdateAllPlatePositions(True)
 
 
-            DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.X = DesignSections(RowCount).Anchors3(MyCurrentSP).X
-            DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.Z = DesignSections(RowCount).Anchors3(MyCurrentSP).Z
+            CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.X = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).X
+            CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).MyLoads.Z = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Z
             Dim minLground As Double = NumericConstants.GetDouble(85)
-            If GeneralInfo.UnitSystem > 0 Then minLground = NumericConstants.GetDouble(43)
-            If DesignSections(RowCount).ProjectInfo.Bottom >
-                 DesignSections(RowCount).Anchors3(MyCurrentSP).Z - DesignSections(RowCount).Anchors3(MyCurrentSP).Lfix -
-                 DesignSections(RowCount).Anchors3(MyCurrentSP).Lfree - minLground Then
-                DesignSections(RowCount).ProjectInfo.Bottom = DesignSections(RowCount).Anchors3(MyCurrentSP).Z -
-                    DesignSections(RowCount).Anchors3(MyCurrentSP).Lfix -
-                    DesignSections(RowCount).Anchors3(MyCurrentSP).Lfree - minLground
+            If MOD_3D_Project.GeneralInfo.UnitSystem > 0 Then minLground = NumericConstants.GetDouble(43)
+            If CountryLookup.DesignSections(RowCount).ProjectInfo.Bottom >
+                 CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Z - CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfix -
+                 CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfree - minLground Then
+                CountryLookup.DesignSections(RowCount).ProjectInfo.Bottom = CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Z -
+                    CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfix -
+                    CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Lfree - minLground
 
-                DesignSections(RowCount).Geometry = DesignSections(RowCount).ProjectInfo
+                CountryLookup.DesignSections(RowCount).Geometry = CountryLookup.DesignSections(RowCount).ProjectInfo
             End If
 
-            ExamineAllLinks(RowCount, DesignSections())
+            SummaryTableBuilder.ExamineAllLinks(RowCount, CountryLookup.DesignSections())
 
             Dim MyAnswerizedOK As Boolean
-            If SelectedRow <> DesignSections(RowCount).Anchors3(MyCurrentSP).Pile.PileInstallMethod AndAlso
-                    Not DesignSections(RowCount).NHsettingsAreSuggested Then
+            If SelectedRow <> CountryLookup.DesignSections(RowCount).Anchors3(MyCurrentSP).Pile.PileInstallMethod AndAlso
+                    Not CountryLookup.DesignSections(RowCount).NHsettingsAreSuggested Then
                 If MsgBox("The geometry/axial geometry settings have been changed." & vbNewLine &
                     "Would you like to apply the suggested geometry/axial geometry configuration ?", MsgBoxStyle.YesNo, "New settings") = vbYes Then
-                    DesignSections(RowCount).ApplyAxialGeoSuggestedSettings()
+                    CountryLookup.DesignSections(RowCount).ApplyAxialGeoSuggestedSettings()
                     MyAnswerizedOK = True
                 End If
             End If
 
-            If DesignSections.GetUpperBound(0) > 0 And GroutOptionCheckBox.Checked Then
+            If CountryLookup.DesignSections.GetUpperBound(0) > 0 And GroutOptionCheckBox.Checked Then
                 Dim MyF As Integer
-                For i = 0 To DesignSections.GetUpperBound(0)
+                For i = 0 To CountryLookup.DesignSections.GetUpperBound(0)
                     MyF = MyStage
-                    MyF = Math.Min(MyF, DesignSections(i).Stages.Count - 1)
-                    Call GetSupport(DesignSections(i).Anchors3(MyCurrentSP).Pile, MyF)
+                    MyF = Math.Min(MyF, CountryLookup.DesignSections(i).Stages.Count - 1)
+                    Call GetSupport(CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Pile, MyF)
 
-                    DesignSections(i).UpdateAllPlatePositions(True)
-                    DesignSections(i).Anchors3(MyCurrentSP).MyLoads.X = DesignSections(i).Anchors3(MyCurrentSP).X
-                    DesignSections(i).Anchors3(MyCurrentSP).MyLoads.Z = DesignSections(i).Anchors3(MyCurrentSP).Z
+                    MOD_3D_Project.DesignSections(i).UpdateAllPlatePositions(True)
+                    CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).MyLoads.X = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).X
+                    CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).MyLoads.Z = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Z
 
-                    If DesignSections(i).ProjectInfo.Bottom >
-                         DesignSections(i).Anchors3(MyCurrentSP).Z - DesignSections(i).Anchors3(MyCurrentSP).Lfix -
-                         DesignSections(i).Anchors3(MyCurrentSP).Lfree - minLground Then
-                        DesignSections(i).ProjectInfo.Bottom = DesignSections(i).Anchors3(MyCurrentSP).Z -
-                         DesignSections(i).Anchors3(MyCurrentSP).Lfix -
-                         DesignSections(i).Anchors3(MyCurrentSP).Lfree - minLground
+                    If CountryLookup.DesignSections(i).ProjectInfo.Bottom >
+                         CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Z - CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfix -
+                         CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfree - minLground Then
+                        CountryLookup.DesignSections(i).ProjectInfo.Bottom = CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Z -
+                         CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfix -
+                         CountryLookup.DesignSections(i).Anchors3(MyCurrentSP).Lfree - minLground
 
-                        DesignSections(i).Geometry = DesignSections(i).ProjectInfo
+                        CountryLookup.DesignSections(i).Geometry = CountryLookup.DesignSections(i).ProjectInfo
                     End If
 
                     If MyAnswerizedOK Then
-                        DesignSections(i).ApplyAxialGeoSuggestedSettings()
+                        CountryLookup.DesignSections(i).ApplyAxialGeoSuggestedSettings()
                     End If
                 Next
             End If
@@ -181,7 +181,7 @@ Partial Public Class FRM_HelicalPileSupport
 
         SupportResult = MyRES
 
-        LayerThicknessColumn.HeaderText = LayerThicknessColumn.HeaderText + " (" + GeneralInfo.ProjectName + ")"
+        LayerThicknessColumn.HeaderText = LayerThicknessColumn.HeaderText + " (" + MOD_3D_Project.GeneralInfo.ProjectName + ")"
 
 
         Me.IsDirty = True
@@ -189,8 +189,8 @@ Partial Public Class FRM_HelicalPileSupport
 
         ColumnCount = MyStage
         RowCount = nSectionCur1
-        RowCount = GetMyDSparent(DesignSections(), RowCount)
-        Call UpdateMyUnits(DesignSections(RowCount).Geometry)
+        RowCount = GetMyDSparent(MOD_3D_Project.DesignSections(), RowCount)
+        Call UpdateMyUnits(CountryLookup.DesignSections(RowCount).Geometry)
 
         UpdateHelicalAnchorList()
         HelixStart = New CodeTables.PileModel
@@ -198,8 +198,8 @@ Partial Public Class FRM_HelicalPileSupport
         HelixStart.CopySupport(MyCurrentSP, HelixStart, False, False)
 
         SelectedRow = HelixStart.PileInstallMethod
-        ShaftLength = DesignSections(RowCount).ProjectInfo.Left
-        ShaftDiameter = DesignSections(RowCount).ProjectInfo.Right
+        ShaftLength = CountryLookup.DesignSections(RowCount).ProjectInfo.Left
+        ShaftDiameter = CountryLookup.DesignSections(RowCount).ProjectInfo.Right
 
         HelixEnd = New CodeTables.PileModel
         If HelixStart.Sections.Count <= 0 Then
@@ -215,8 +215,8 @@ Partial Public Class FRM_HelicalPileSupport
         HelixEnd.BelledTbase = HelixStart.BelledTbase
         HelixEnd.UseBelledCaisson = HelixStart.UseBelledCaisson
 
-        If NonHelicalSections.Count = 0 Then
-            NonHelicalSections.Add(New CircularConcreteSection("2 - 0.049 in"))
+        If CountryLookup.NonHelicalSections.Count = 0 Then
+            CountryLookup.NonHelicalSections.Add(New CircularConcreteSection("2 - 0.049 in"))
         End If
 
         MainTabControl2.ItemSize = New System.Drawing.Size(0, 1)  'No visible Tabs
@@ -238,15 +238,15 @@ Partial Public Class FRM_HelicalPileSupport
         End If
 
 
-        If StageCount = 0 Then
+        If PlanRenderer2.StageCount = 0 Then
             PileTypeComboBox.Items(0) = "5 mts."
             PileTypeComboBox.Items(1) = "2 ft"
         End If
 
         Me.Text = Me.Text + "Phase" + CStr(MyStage)
 
-        PitchValue = DesignSections(nSectionCur1).ProjectInfo.Top
-        ThicknessValue = DesignSections(nSectionCur1).ProjectInfo.Bottom
+        PitchValue = CountryLookup.DesignSections(nSectionCur1).ProjectInfo.Top
+        ThicknessValue = CountryLookup.DesignSections(nSectionCur1).ProjectInfo.Bottom
         PileTypeCombo.Items.Clear()
         For i = 2 To LookupStrings.GetUpperBound(0)
             PileTypeCombo.Items.Add(LookupStrings(i))
@@ -257,7 +257,7 @@ Partial Public Class FRM_HelicalPileSupport
         UpdateResults(HelixStart, MyStage, MyRES)
         SelectedIndex = HelixStart.Index
 
-        If DesignSections.GetUpperBound(0) = 0 Then
+        If CountryLookup.DesignSections.GetUpperBound(0) = 0 Then
             GroutOptionCheckBox.Visible = False
         End If
         Me.ShowDialog()
@@ -267,13 +267,13 @@ Partial Public Class FRM_HelicalPileSupport
             ValuesAreChangedB = True
             Call GetSupport(MyCurrentSP, MyStage)
             Dim minLground As Double = NumericConstants.GetDouble(85)
-            If GeneralInfo.UnitSystem > 0 Then minLground = NumericConstants.GetDouble(43)
-            If DesignSections(RowCount).ProjectInfo.Bottom >
+            If MOD_3D_Project.GeneralInfo.UnitSystem > 0 Then minLground = NumericConstants.GetDouble(43)
+            If CountryLookup.DesignSections(RowCount).ProjectInfo.Bottom >
                  MyCurrentSP.Z - MyCurrentSP.Lfix - MyCurrentSP.Lfree - minLground Then
-                DesignSections(RowCount).ProjectInfo.Bottom = MyCurrentSP.Z - MyCurrentSP.Lfix - MyCurrentSP.Lfree - minLground
-                DesignSections(RowCount).Geometry = DesignSections(RowCount).ProjectInfo
+                CountryLookup.DesignSections(RowCount).ProjectInfo.Bottom = MyCurrentSP.Z - MyCurrentSP.Lfix - MyCurrentSP.Lfree - minLground
+                CountryLookup.DesignSections(RowCount).Geometry = CountryLookup.DesignSections(RowCount).ProjectInfo
             End If
-            ExamineAllLinks(RowCount, DesignSections())
+            SummaryTableBuilder.ExamineAllLinks(RowCount, CountryLookup.DesignSections())
             If SelectedRow <> MyCurrentSP.PileInstallMethod Then
             End If
 
@@ -321,18 +321,18 @@ Partial Public Class FRM_HelicalPileSupport
                 CellGrid(2, i - 1).Value = False
                 CellGrid(2, i - 1).ReadOnly = True
             Else
-                If NonHelicalSections(MyListLinksTypes(i)).PileFamily = 2 And _
-                 NonHelicalSections(MyListLinksTypes(i - 1)).PileFamily = 2 Then
-                    If NonHelicalSections(MyListLinksTypes(i)).isEndlessMat = 1 And
-                        NonHelicalSections(MyListLinksTypes(i - 1)).isEndlessMat = 1 Then
+                If CountryLookup.NonHelicalSections(MyListLinksTypes(i)).PileFamily = 2 And _
+                 CountryLookup.NonHelicalSections(MyListLinksTypes(i - 1)).PileFamily = 2 Then
+                    If CountryLookup.NonHelicalSections(MyListLinksTypes(i)).isEndlessMat = 1 And
+                        CountryLookup.NonHelicalSections(MyListLinksTypes(i - 1)).isEndlessMat = 1 Then
                         CellGrid(2, i - 1).ReadOnly = True
                     Else
                         CellGrid(2, i - 1).Value = False
                         CellGrid(2, i - 1).ReadOnly = True
                     End If
 
-                ElseIf (NonHelicalSections(MyListLinksTypes(i)).PileFamily = 4 And _
-                         NonHelicalSections(MyListLinksTypes(i - 1)).PileFamily = 4) Then
+                ElseIf (CountryLookup.NonHelicalSections(MyListLinksTypes(i)).PileFamily = 4 And _
+                         CountryLookup.NonHelicalSections(MyListLinksTypes(i - 1)).PileFamily = 4) Then
                     CellGrid(2, i - 1).ReadOnly = True
                 Else
                     CellGrid(2, i - 1).Value = False

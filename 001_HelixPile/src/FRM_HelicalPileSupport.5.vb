@@ -129,7 +129,7 @@ Partial Public Class FRM_HelicalPileSupport
 
 			'' Take Value of TextBox into account
 			Dim value As Double = sender.Text
-			Select Case DesignSections(RowCount).d.UnitSystem
+			Select Case CountryLookup.DesignSections(RowCount).d.UnitSystem
 				Case 0
 					''MKS
 					If value < 60 Then
@@ -172,7 +172,7 @@ Partial Public Class FRM_HelicalPileSupport
 				title = UnitConversions.AppTitle + HelperLanguage.HelperMessage(45)
 			End If
 			''MKS
-			Select Case DesignSections(RowCount).d.UnitSystem
+			Select Case CountryLookup.DesignSections(RowCount).d.UnitSystem
 				Case 0
 					''MKS
 					If value < 60 Then
@@ -233,7 +233,7 @@ Partial Public Class FRM_HelicalPileSupport
 			End If
 
 			''MKS
-			Select Case DesignSections(RowCount).d.UnitSystem
+			Select Case CountryLookup.DesignSections(RowCount).d.UnitSystem
 				Case 0
 					''MKS
 					If value < 60 Then
@@ -295,13 +295,13 @@ Partial Public Class FRM_HelicalPileSupport
 				title = UnitConversions.AppTitle + HelperLanguage.HelperMessage(71)
 			End If
 
-			Dim minLfix As Double = Math.Round(HelicalAnchors(Math.Max(AnchorComboBox.SelectedIndex, 1)).Return_MinFixedLength, 3)
+			Dim minLfix As Double = Math.Round(ModMain.HelicalAnchors(Math.Max(AnchorComboBox.SelectedIndex, 1)).Return_MinFixedLength, 3)
 
 			If value < minLfix Then
-				message = HelperLanguage.HelperMessage(81) + (minLfix).ToString + HelperLanguage.HelperMessage(29) + GeneralInfo.pan + HelperLanguage.HelperMessage(25)
+				message = HelperLanguage.HelperMessage(81) + (minLfix).ToString + HelperLanguage.HelperMessage(29) + MOD_3D_Project.GeneralInfo.pan + HelperLanguage.HelperMessage(25)
 
 				If UnitConversions.StageCount = 0 Then
-					message = HelperLanguage.HelperMessage(119) + (minLfix).ToString + HelperLanguage.HelperMessage(29) + GeneralInfo.pan + HelperLanguage.HelperMessage(25)
+					message = HelperLanguage.HelperMessage(119) + (minLfix).ToString + HelperLanguage.HelperMessage(29) + MOD_3D_Project.GeneralInfo.pan + HelperLanguage.HelperMessage(25)
 				End If
 				MsgBox(message, MsgBoxStyle.Exclamation)
 				FixedLengthTextBox.Text = minLfix.ToString()

@@ -96,7 +96,7 @@ Public Class FRM_HelicalTableResults
 
                 section.PileElements(0).Analysis.GenerateStressPointTable(section.PileElements(0).Analysis.StressPoints(stage), S, True, section.ProjectInfo, section.PileElements(0).PileModel)
 
-                GenerateGridFromString(Me.StressPointsGrid, S, True, True)
+                SummaryTableBuilder.GenerateGridFromString(Me.StressPointsGrid, S, True, True)
 
             ElseIf section.DeepFNDanalysisMode = MODEFOUNDATION.BOTH_PILE_AND_DEEP Then
                 If pileCap < 0 OrElse pile < 0 Then Exit Sub
@@ -104,7 +104,7 @@ Public Class FRM_HelicalTableResults
 
                 section.Footings(pileCap).Piles(pile).Element.Analysis.GenerateStressPointTable(section.Footings(pileCap).Piles(pile).Element.Analysis.StressPoints(stage), S, True, section.ProjectInfo, section.PileElements(0).PileModel)
 
-                GenerateGridFromString(Me.StressPointsGrid, S, True, True)
+                SummaryTableBuilder.GenerateGridFromString(Me.StressPointsGrid, S, True, True)
 
 
             End If

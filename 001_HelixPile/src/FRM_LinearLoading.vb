@@ -9,7 +9,7 @@ Public Class FRM_LinearLoading
 
         updateTimeHistoriesCombo()
         UpdateLoadTypes(LoadTypeCombo)
-        InfoLabel.Text = GeneralInfo.unitForce
+        InfoLabel.Text = MOD_3D_Project.GeneralInfo.unitForce
         LA.Updatefrm(QL)
         Updatefrm(QL, MyN)
 
@@ -76,7 +76,7 @@ Public Class FRM_LinearLoading
 
     Private Sub Updatefrm(ByRef loadData As LinearLoad, ByRef stageIndex As Integer)
         Try
-            loadData.AdjustForNumberOfStages(DesignSections(SelectedLoadCase).GetNumberOfStages)
+            loadData.AdjustForNumberOfStages(CountryLookup.DesignSections(SelectedLoadCase).GetNumberOfStages)
         Catch ex As Exception
         End Try
         NameTextBox.Text = loadData.Name
@@ -139,25 +139,25 @@ Public Class FRM_LinearLoading
                 End If
                 grid(1, i).Value = loadData.Stages(i).StartValue
                 grid(2, i).Value = loadData.Stages(i).EndValue
-                If i <= DesignSections(SelectedLoadCase).GetNumberOfStages Then grid.Rows(i).HeaderCell.Value = DesignSections(SelectedLoadCase).Stages(i).Name
+                If i <= CountryLookup.DesignSections(SelectedLoadCase).GetNumberOfStages Then grid.Rows(i).HeaderCell.Value = CountryLookup.DesignSections(SelectedLoadCase).Stages(i).Name
             Next
         End If
     End Sub
     Private Sub CBX_ForceType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ForceTypeCombo.SelectedIndexChanged
         If ForceTypeCombo.SelectedIndex < 3 Then
-            InfoLabel.Text = GeneralInfo.unitRotation + ";" + GeneralInfo.unitLength
+            InfoLabel.Text = MOD_3D_Project.GeneralInfo.unitRotation + ";" + MOD_3D_Project.GeneralInfo.unitLength
         Else
-            InfoLabel.Text = GeneralInfo.unitMoment + ";" + GeneralInfo.unitLength
+            InfoLabel.Text = MOD_3D_Project.GeneralInfo.unitMoment + ";" + MOD_3D_Project.GeneralInfo.unitLength
         End If
     End Sub
 
     Private Sub CHBX_isdynamic_CheckedChanged(sender As Object, e As EventArgs) Handles DynamicExcitationCheckBox.CheckedChanged
         If DynamicExcitationCheckBox.Checked Then
-            If TimeHistoryMultipliers.Count = 0 Then
+            If DynamicExcitation.TimeHistoryMultipliers.Count = 0 Then
                 MsgBox("No time histories yet. 'Add New' need to be edited.", 27)
                 Dim TH_frm As New FRM_timeHistory
                 TH_frm.ShowDialog()
-                If TimeHistoryMultipliers.Count = 0 Then
+                If DynamicExcitation.TimeHistoryMultipliers.Count = 0 Then
                     DynamicExcitationCheckBox.Checked = False 'return if there is no time history, set to 0
                     Exit Sub
                 End If
@@ -184,8 +184,8 @@ Public Class FRM_LinearLoading
     End Sub
     Sub updateTimeHistoriesCombo()
         MultiplierCombo.Items.Clear()
-        For i = 0 To TimeHistoryMultipliers.Count - 1
-            MultiplierCombo.Items.Add(TimeHistoryMultipliers(i).name)
+        For i = 0 To DynamicExcitation.TimeHistoryMultipliers.Count - 1
+            MultiplierCombo.Items.Add(DynamicExcitation.TimeHistoryMultipliers(i).name)
         Next
     End Sub
 

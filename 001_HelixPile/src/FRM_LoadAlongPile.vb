@@ -34,7 +34,7 @@ Partial Public Class FRM_LoadAlongPile
                 ModelInfo.DesignSections(AppState.Pnum).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
             Next
             ModelInfo.DesignSections(AppState.Pnum).CalculateAllLoads()
-            ExamineAllLinks(AppState.Pnum, ModelInfo.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(AppState.Pnum, ModelInfo.DesignSections)
             If Me.ChkCopyToAllSections.Checked Then
                 For j As Integer = 0 To ModelInfo.DesignSections.GetUpperBound(0)
                     If ModelInfo.DesignSections(j).U(0).MyLoads Is Nothing Then ModelInfo.DesignSections(j).U(0).MyLoads = New LoadGroup
@@ -72,7 +72,7 @@ Partial Public Class FRM_LoadAlongPile
                 ModelInfo.DesignSections(AppState.Pnum).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
             Next
             ModelInfo.DesignSections(AppState.Pnum).CalculateAllLoads()
-            ExamineAllLinks(AppState.Pnum, ModelInfo.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(AppState.Pnum, ModelInfo.DesignSections)
         End If
     End Sub
     Private Sub SetupBasicFrm(ByRef a As Object, ByRef b As Integer)

@@ -38,7 +38,7 @@ Partial Public Class FRM_Main
             DesignSectionTabs.TabPages.Add(MyTabPage)
             DesignSectionTabs.SelectTab(MyTabPage)
 
-            Project3D.DesignSections(SelectedLoadCase).BaseTab = MyTabPage
+            MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).BaseTab = MyTabPage
             FRM_planview.Dock = DockStyle.Fill
 
         Catch ex As Exception
@@ -58,7 +58,7 @@ Partial Public Class FRM_Main
             DesignSectionTabs.TabPages.Add(MyTabPage)
             DesignSectionTabs.SelectTab(MyTabPage)
 
-            Project3D.DesignSections(SelectedLoadCase).BaseTab = MyTabPage
+            MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).BaseTab = MyTabPage
             FRM_planview.Dock = DockStyle.Fill
 
         Catch ex As Exception
@@ -69,8 +69,8 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow = True Then Exit Sub
         Try
             Dim DesignSelectionKey = SelectedLoadCase
-            DesignSelectionKey = GetMyDSparent(Project3D.DesignSections, DesignSelectionKey)
-            Project3D.DesignSections(DesignSelectionKey).ViewY = Convert.ToDouble(ViewYInput.Value)
+            DesignSelectionKey = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, DesignSelectionKey)
+            MOD_3D_Project.Project3D.DesignSections(DesignSelectionKey).ViewY = Convert.ToDouble(ViewYInput.Value)
         Catch ex As Exception
         End Try
         refreshViews()
@@ -93,8 +93,8 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow = True Then Exit Sub
         Try
             Dim DesignSelectionKey = SelectedLoadCase
-            DesignSelectionKey = GetMyDSparent(Project3D.DesignSections, DesignSelectionKey)
-            Project3D.DesignSections(DesignSelectionKey).ViewWidth = Convert.ToDouble(ViewWidthInput.Value)
+            DesignSelectionKey = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, DesignSelectionKey)
+            MOD_3D_Project.Project3D.DesignSections(DesignSelectionKey).ViewWidth = Convert.ToDouble(ViewWidthInput.Value)
         Catch ex As Exception
         End Try
         refreshViews()
@@ -176,9 +176,9 @@ Partial Public Class FRM_Main
                 End If
             Next
             Dim lx, ly, lz As Double
-            lx = Project3D.DesignSections(SelectedLoadCase).ProjectInfo.Left + Project3D.DesignSections(SelectedLoadCase).ProjectInfo.Right
+            lx = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).ProjectInfo.Left + MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).ProjectInfo.Right
             ly = lx
-            lz = Project3D.DesignSections(SelectedLoadCase).ProjectInfo.Top
+            lz = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).ProjectInfo.Top
             Dim FRM_3dview As New FRM_3DVIEW(lx, ly, lz)
             Dim MyTabPage = New TabPage(_ThisCap_Frame3D)
             MyTabPage.Controls.Add(FRM_3dview)
@@ -186,7 +186,7 @@ Partial Public Class FRM_Main
             DesignSectionTabs.TabPages.Add(MyTabPage)
             DesignSectionTabs.SelectTab(MyTabPage)
 
-            Project3D.DesignSections(SelectedLoadCase).BaseTab = MyTabPage
+            MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).BaseTab = MyTabPage
             FRM_3dview.Dock = DockStyle.Fill
 
         Catch ex As Exception
@@ -202,9 +202,9 @@ Partial Public Class FRM_Main
     Private Sub CHK_UsePileAnalysisProfiles_Click(sender As Object, e As EventArgs) Handles UsePileAnalysisProfilesCheck.Click
         Try
             Dim DesignSelectionKey = SelectedLoadCase
-            DesignSelectionKey = GetMyDSparent(Project3D.DesignSections, DesignSelectionKey)
-            Project3D.DesignSections(DesignSelectionKey).UseProfileSoilModels = UsePileAnalysisProfilesCheck.Checked
-            ExamineAllLinks(DesignSelectionKey, Project3D.DesignSections)
+            DesignSelectionKey = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, DesignSelectionKey)
+            MOD_3D_Project.Project3D.DesignSections(DesignSelectionKey).UseProfileSoilModels = UsePileAnalysisProfilesCheck.Checked
+            SummaryTableBuilder.ExamineAllLinks(DesignSelectionKey, MOD_3D_Project.Project3D.DesignSections)
         Catch ex As Exception
         End Try
         refreshViews()
@@ -214,23 +214,23 @@ Partial Public Class FRM_Main
     Private Sub CBX_Helical_Su_Disturbance_SelectedIndexChanged(sender As Object, e As EventArgs) Handles HelicalDisturbanceComboBox.SelectedIndexChanged
         If MyTabsAreUpdatingNow = True Then Exit Sub
         Try
-            Dim ds = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-            Dim l = Project3D.DesignSections(SelectedLoadCase).iStage
+            Dim ds = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).iStage
             Dim theselect = HelicalDisturbanceComboBox.SelectedIndex - 1
-            If Not Project3D.DesignSections(ds).Stages(l).StructuralProperties.NSD_type = theselect Then
+            If Not MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).StructuralProperties.NSD_type = theselect Then
                 Dim i0 As Integer = l
                 Dim sc = i0
                 Dim ec = i0
-                If ApplyToAllStages(Project3D.DesignSections(ds)) Then
+                If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ds)) Then
                     sc = 0
-                    ec = Project3D.DesignSections(ds).Stages.Count - 1
+                    ec = MOD_3D_Project.Project3D.DesignSections(ds).Stages.Count - 1
                 End If
                 For sc = sc To ec
-                    Project3D.DesignSections(ds).Stages(sc).StructuralProperties.NSD_type = HelicalDisturbanceComboBox.SelectedIndex - 1
+                    MOD_3D_Project.Project3D.DesignSections(ds).Stages(sc).StructuralProperties.NSD_type = HelicalDisturbanceComboBox.SelectedIndex - 1
                 Next
                 Dim a0 = CStr(HelicalDisturbanceComboBox.Items(theselect + 1))
                 HelicalDisturbanceComboBox.SelectedItem = a0
-                ExamineAllLinks(ds, Project3D.DesignSections)
+                SummaryTableBuilder.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
                 refreshViews()
                 Me.Invalidate()
             End If
@@ -249,14 +249,14 @@ Partial Public Class FRM_Main
             ReportModule.SelectConfigTextByIndex(ls)
             ls = 2258
             ReportModule.SelectConfigTextByIndex(ls)
-            Dim l = Project3D.DesignSections(SelectedLoadCase).iStage
+            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).iStage
             ds = SelectedLoadCase
-            ds = GetMyDSparent(Project3D.DesignSections, ds)
-            Project3D.DesignSections(ds).Stages(l).EQ_Use = EquipmentCheck.Checked
+            ds = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, ds)
+            MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).EQ_Use = EquipmentCheck.Checked
             SeismicPanel.Enabled = EquipmentCheck.Checked
         Catch ex As Exception
         End Try
-        ExamineAllLinks(ds, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
     End Sub
@@ -266,12 +266,12 @@ Partial Public Class FRM_Main
         Dim ds As Integer
         Try
             ds = SelectedLoadCase
-            ds = GetMyDSparent(Project3D.DesignSections, ds)
-            Dim l = Project3D.DesignSections(SelectedLoadCase).iStage
-            Project3D.DesignSections(ds).Stages(l).EQ_ax = Convert.ToDouble(AxNumericUpDown.Value)
+            ds = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, ds)
+            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).iStage
+            MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).EQ_ax = Convert.ToDouble(AxNumericUpDown.Value)
         Catch ex As Exception
         End Try
-        ExamineAllLinks(ds, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
     End Sub
@@ -292,12 +292,12 @@ Partial Public Class FRM_Main
         Dim ds As Integer
         Try
             ds = SelectedLoadCase
-            ds = GetMyDSparent(Project3D.DesignSections, ds)
-            Dim l = Project3D.DesignSections(SelectedLoadCase).iStage
-            Project3D.DesignSections(ds).Stages(l).EQ_ay = Convert.ToDouble(AyNumericUpDown.Value)
+            ds = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, ds)
+            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).iStage
+            MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).EQ_ay = Convert.ToDouble(AyNumericUpDown.Value)
         Catch ex As Exception
         End Try
-        ExamineAllLinks(ds, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
     End Sub
@@ -320,12 +320,12 @@ Partial Public Class FRM_Main
         Dim ds As Integer
         Try
             ds = SelectedLoadCase
-            ds = GetMyDSparent(Project3D.DesignSections, ds)
-            Dim l = Project3D.DesignSections(SelectedLoadCase).iStage
-            Project3D.DesignSections(ds).Stages(l).EQ_az = Convert.ToDouble(AzNumericUpDown.Value)
+            ds = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, ds)
+            Dim l = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).iStage
+            MOD_3D_Project.Project3D.DesignSections(ds).Stages(l).EQ_az = Convert.ToDouble(AzNumericUpDown.Value)
         Catch ex As Exception
         End Try
-        ExamineAllLinks(ds, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(ds, MOD_3D_Project.Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
     End Sub

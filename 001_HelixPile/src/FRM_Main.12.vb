@@ -34,28 +34,28 @@ Partial Public Class FRM_Main
 
     Private Sub BTN_Stage_Paste_Click(sender As Object, e As EventArgs) Handles StagePasteButton.Click
 
-        If UnitConversions.ActiveSoilIndex <= Project3D.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - 1 Then
+        If UnitConversions.ActiveSoilIndex <= CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - 1 Then
             Dim ANSW2 As Integer
             Dim message, title As String
             If UnitConversions.StageCount <> 1 Then
 
                 title = UnitConversions.AppTitle + My.Resources.FRM_Main_1_0
 
-                message = My.Resources.FRM_Main_1_1 + CStr(UnitConversions.ActiveSoilIndex) + My.Resources.FRM_Main_1_2 + CStr(Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage) + My.Resources.FRM_Main_1_3
+                message = My.Resources.FRM_Main_1_1 + CStr(UnitConversions.ActiveSoilIndex) + My.Resources.FRM_Main_1_2 + CStr(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage) + My.Resources.FRM_Main_1_3
                 message = message + My.Resources.FRM_Main_1_7
             Else
                 title = UnitConversions.AppTitle + My.Resources.FRM_Main_1_4
-                message = My.Resources.FRM_Main_1_5 + CStr(UnitConversions.ActiveSoilIndex) + My.Resources.FRM_Main_1_6 + CStr(Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage) + My.Resources.FRM_Main_1_3
+                message = My.Resources.FRM_Main_1_5 + CStr(UnitConversions.ActiveSoilIndex) + My.Resources.FRM_Main_1_6 + CStr(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage) + My.Resources.FRM_Main_1_3
             End If
 
 
             ANSW2 = MsgBox(message, MsgBoxStyle.YesNoCancel, title)
 
             If ANSW2 = MsgBoxResult.Yes Then
-                If UnitConversions.ActiveSoilIndex < 1 = False And UnitConversions.ActiveSoilIndex = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage = False And UnitConversions.ActiveSoilIndex > ANSW2 = False Then
-                    Dim MyParent = GetMyDSparent(Project3D.DesignSections, UnitConversions.SelectedLoadCase)
-                    Project3D.DesignSections(MyParent).PasteStage(UnitConversions.ActiveSoilIndex, Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage, Project3D.DesignSections(MyParent))
-                    ExamineAllLinks(MyParent, Project3D.DesignSections)
+                If UnitConversions.ActiveSoilIndex < 1 = False And UnitConversions.ActiveSoilIndex = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage = False And UnitConversions.ActiveSoilIndex > ANSW2 = False Then
+                    Dim MyParent = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+                    CountryLookup.Project3D.DesignSections(MyParent).PasteStage(UnitConversions.ActiveSoilIndex, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage, CountryLookup.Project3D.DesignSections(MyParent))
+                    SummaryTableBuilder.ExamineAllLinks(MyParent, CountryLookup.Project3D.DesignSections)
                     refreshViews()
                 End If
 
@@ -82,56 +82,56 @@ Partial Public Class FRM_Main
 
 
             dsm = UnitConversions.SelectedLoadCase
-            dsm = GetMyDSparent(Project3D.DesignSections, dsm)
-            stm = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
-            Count = Project3D.DesignSections(dsm).Stages(stm).Surface_Left.GetUpperBound(0)
+            dsm = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, dsm)
+            stm = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+            Count = CountryLookup.Project3D.DesignSections(dsm).Stages(stm).Surface_Left.GetUpperBound(0)
 
             Z = NquTipInput.Value
             Z = a.Text
-            Dim ELevation As Double = Project3D.DesignSections(dsm).Stages(stm).Surface_Left(Count).Y
+            Dim ELevation As Double = CountryLookup.Project3D.DesignSections(dsm).Stages(stm).Surface_Left(Count).Y
             If Z = ELevation Then
                 Exit Sub
             End If
 
 
-            SurfaceLIsLevel = CheckSurfaceIsLevel(Project3D.DesignSections(dsm).Stages(stm).Surface_Left)
+            SurfaceLIsLevel = CheckSurfaceIsLevel(CountryLookup.Project3D.DesignSections(dsm).Stages(stm).Surface_Left)
 
 
             If SurfaceLIsLevel = True Then
-                Project3D.DesignSections(dsm).SetLevelSurface(Z, 0, stm, stm)
+                CountryLookup.Project3D.DesignSections(dsm).SetLevelSurface(Z, 0, stm, stm)
             Else
-                Project3D.DesignSections(dsm).Stages(stm).Surface_Left(Count).Y = Z
+                CountryLookup.Project3D.DesignSections(dsm).Stages(stm).Surface_Left(Count).Y = Z
             End If
 
             Try
 
-                Recheck_LoadsWaterAndOthers(Project3D.DesignSections(dsm), t, Project3D)
+                StageArrayUtils.Recheck_LoadsWaterAndOthers(CountryLookup.Project3D.DesignSections(dsm), t, CountryLookup.Project3D)
             Catch ex As Exception
             End Try
 
             Try
-                Recheck_Stages(Project3D.DesignSections(dsm).ProjectInfo, Project3D.DesignSections(dsm), Project3D)
+                StageArrayUtils.Recheck_Stages(CountryLookup.Project3D.DesignSections(dsm).ProjectInfo, CountryLookup.Project3D.DesignSections(dsm), CountryLookup.Project3D)
             Catch ex As Exception
             End Try
 
             Try
 
-                Update_GenTreeStageAssumptions(dsm, stm, Project3D.DesignSections, SectionTree)
+                SummaryTableBuilder.Update_GenTreeStageAssumptions(dsm, stm, CountryLookup.Project3D.DesignSections, SectionTree)
             Catch ex As Exception
             End Try
 
         Catch ex As Exception
         End Try
         Try
-            If Project3D.DesignSections(dsm).UseRightWall = False Then
-                WallLevelInput.Text = Project3D.DesignSections(dsm).Stages(stm).Water_Left.Z
+            If CountryLookup.Project3D.DesignSections(dsm).UseRightWall = False Then
+                WallLevelInput.Text = CountryLookup.Project3D.DesignSections(dsm).Stages(stm).Water_Left.Z
             Else
-                WallLevelInput.Text = Project3D.DesignSections(dsm).Stages(stm).Water_Left.Z
+                WallLevelInput.Text = CountryLookup.Project3D.DesignSections(dsm).Stages(stm).Water_Left.Z
             End If
 
         Catch ex As Exception
         End Try
-        ExamineAllLinks(dsm, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(dsm, CountryLookup.Project3D.DesignSections)
 
 
         refreshViews()
@@ -173,27 +173,27 @@ Partial Public Class FRM_Main
 
 
             MYDS = UnitConversions.SelectedLoadCase
-            MYDS = GetMyDSparent(Project3D.DesignSections, MYDS)
+            MYDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, MYDS)
 
 
-            my_stage = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+            my_stage = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
 
-            Project3D.DesignSections(MYDS).Stages(my_stage).Water_Left.Z = WallLevelInput.Value
-            Project3D.DesignSections(MYDS).Stages(my_stage).Water_Left.Y_Input_mode = Project3D.DesignSections(MYDS).Stages(my_stage).Water_Left.Z
+            CountryLookup.Project3D.DesignSections(MYDS).Stages(my_stage).Water_Left.Z = WallLevelInput.Value
+            CountryLookup.Project3D.DesignSections(MYDS).Stages(my_stage).Water_Left.Y_Input_mode = CountryLookup.Project3D.DesignSections(MYDS).Stages(my_stage).Water_Left.Z
 
             Dim DSused As Integer = UnitConversions.SelectedLoadCase
-            DSused = CheckLinkedDS_Limitations(Project3D.DesignSections, MYDS, my_stage, 0, AlterLinked, My.Resources.aye_Lateral_Earth_Pressure_map_will_be_Linked_between_these_two_sections__Should_we_alter_the_Water_Level_on_dependent_Section_too_, True, False)
+            DSused = CheckLinkedDS_Limitations(CountryLookup.Project3D.DesignSections, MYDS, my_stage, 0, AlterLinked, My.Resources.aye_Lateral_Earth_Pressure_map_will_be_Linked_between_these_two_sections__Should_we_alter_the_Water_Level_on_dependent_Section_too_, True, False)
             If AlterLinked = True Then
-                Project3D.DesignSections(DSused).Stages(my_stage).Water_Left.Z = WallLevelInput.Value
-                Project3D.DesignSections(DSused).Stages(my_stage).Water_Left.Y_Input_mode = Project3D.DesignSections(DSused).Stages(my_stage).Water_Left.Z
+                CountryLookup.Project3D.DesignSections(DSused).Stages(my_stage).Water_Left.Z = WallLevelInput.Value
+                CountryLookup.Project3D.DesignSections(DSused).Stages(my_stage).Water_Left.Y_Input_mode = CountryLookup.Project3D.DesignSections(DSused).Stages(my_stage).Water_Left.Z
 
             End If
-            Update_GenTreeStageAssumptions(MYDS, my_stage, Project3D.DesignSections, SectionTree)
+            SummaryTableBuilder.Update_GenTreeStageAssumptions(MYDS, my_stage, CountryLookup.Project3D.DesignSections, SectionTree)
         Catch ex As Exception
         End Try
 
-        ExamineAllLinks(MYDS, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(MYDS, CountryLookup.Project3D.DesignSections)
         refreshViews()
 
         Me.Invalidate()
@@ -226,8 +226,8 @@ Partial Public Class FRM_Main
         Try
 
             DSparent = UnitConversions.SelectedLoadCase
-            DSparent = GetMyDSparent(Project3D.DesignSections, DSparent)
-            t = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+            DSparent = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, DSparent)
+            t = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
             Dim newFs As Double = BearingFsInput.Text
             newFs = Max(newFs, BinaryResources.GetDouble(9))
@@ -242,7 +242,7 @@ Partial Public Class FRM_Main
                 message = message + My.Resources.FRM_Main_8_68
             End If
             Dim ANSW2 As Integer
-            If Project3D.DesignSections(UnitConversions.SelectedLoadCase).GetNumberOfStages = 0 Then
+            If CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GetNumberOfStages = 0 Then
                 ANSW2 = MsgBoxResult.Yes
             Else
                 ANSW2 = MsgBox(message, MsgBoxStyle.YesNo, title)
@@ -250,19 +250,19 @@ Partial Public Class FRM_Main
 
 
             Dim I, II, III As Integer
-            I = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+            I = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             II = I
             If ANSW2 = MsgBoxResult.Yes Then
 
                 I = 0
-                II = Project3D.DesignSections(DSparent).Stages.Count - 1
+                II = CountryLookup.Project3D.DesignSections(DSparent).Stages.Count - 1
 
             End If
             Try
 
 
                 For III = I To II Step 1
-                    Project3D.DesignSections(DSparent).Stages(III).FSCheck.FS_HelicalBearing = newFs
+                    CountryLookup.Project3D.DesignSections(DSparent).Stages(III).FSCheck.FS_HelicalBearing = newFs
                 Next
             Catch ex As Exception
             End Try
@@ -272,7 +272,7 @@ Partial Public Class FRM_Main
         Catch ex As Exception
             Try
 
-                BearingFsInput.Text = Project3D.DesignSections(DSparent).Stages(t).FS_Bearing
+                BearingFsInput.Text = MOD_3D_Project.Project3D.DesignSections(DSparent).Stages(t).FS_Bearing
             Catch exx As Exception
 
                 BearingFsInput.Text = 1
@@ -281,7 +281,7 @@ Partial Public Class FRM_Main
 
         End Try
 
-        ExamineAllLinks(DSparent, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(DSparent, CountryLookup.Project3D.DesignSections)
         refreshViews()
 
         Me.Invalidate()
@@ -310,8 +310,8 @@ Partial Public Class FRM_Main
         Try
 
             DSparent = UnitConversions.SelectedLoadCase
-            DSparent = GetMyDSparent(Project3D.DesignSections, DSparent)
-            t = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+            DSparent = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, DSparent)
+            t = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
             Dim newFs As Double = FsShaftTextBox.Text
             newFs = Max(newFs, BinaryResources.GetDouble(9))
@@ -326,7 +326,7 @@ Partial Public Class FRM_Main
                 message = message + My.Resources.FRM_Main_8_65
             End If
             Dim ANSW2 As Integer
-            If Project3D.DesignSections(UnitConversions.SelectedLoadCase).GetNumberOfStages = 0 Then
+            If CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GetNumberOfStages = 0 Then
                 ANSW2 = MsgBoxResult.Yes
             Else
                 ANSW2 = MsgBox(message, MsgBoxStyle.YesNo, title)
@@ -334,19 +334,19 @@ Partial Public Class FRM_Main
 
 
             Dim I, II, III As Integer
-            I = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+            I = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             II = I
             If ANSW2 = MsgBoxResult.Yes Then
 
                 I = 0
-                II = Project3D.DesignSections(DSparent).Stages.Count - 1
+                II = CountryLookup.Project3D.DesignSections(DSparent).Stages.Count - 1
 
             End If
             Try
 
 
                 For III = I To II Step 1
-                    Project3D.DesignSections(DSparent).Stages(III).FSCheck.FS_HelicalShaft = newFs
+                    CountryLookup.Project3D.DesignSections(DSparent).Stages(III).FSCheck.FS_HelicalShaft = newFs
                 Next
             Catch ex As Exception
             End Try
@@ -356,7 +356,7 @@ Partial Public Class FRM_Main
         Catch ex As Exception
             Try
 
-                FsShaftTextBox.Text = Project3D.DesignSections(DSparent).Stages(t).FSCheck.FS_HelicalShaft
+                FsShaftTextBox.Text = CountryLookup.Project3D.DesignSections(DSparent).Stages(t).FSCheck.FS_HelicalShaft
             Catch exx As Exception
 
                 FsShaftTextBox.Text = 1
@@ -365,7 +365,7 @@ Partial Public Class FRM_Main
 
         End Try
 
-        ExamineAllLinks(DSparent, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(DSparent, CountryLookup.Project3D.DesignSections)
         refreshViews()
 
         Me.Invalidate()
@@ -389,7 +389,7 @@ Partial Public Class FRM_Main
 
     Private Sub btnBorings_Click(ByVal a As Object, ByVal b As EventArgs) Handles BoringsButton.Click
 
-        Dim myNewLayerEditForm = New LayerData(Project3D.DesignSections(UnitConversions.SelectedLoadCase).BoringIndex, UnitConversions.SelectedLoadCase, False, False)
+        Dim myNewLayerEditForm = New LayerData(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).BoringIndex, UnitConversions.SelectedLoadCase, False, False)
         Dim BOR_ind As Integer
 
 
@@ -399,13 +399,13 @@ Partial Public Class FRM_Main
         Catch ex As Exception
         End Try
         Try
-            Update_TreeALL(SectionTree, True, 0, False)
+            SummaryTableBuilder.Update_TreeALL(SectionTree, True, 0, False)
 
         Catch ex As Exception
         End Try
         Try
-            BOR_ind = Project3D.DesignSections(UnitConversions.SelectedLoadCase).BoringIndex - 1
-            Update_BoringListElegant(BoringBox, Project3D.Borings)
+            BOR_ind = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).BoringIndex - 1
+            Update_BoringListElegant(BoringBox, CountryLookup.Project3D.Borings)
             BoringBox.SelectedIndex = BOR_ind
         Catch ex As Exception
         End Try

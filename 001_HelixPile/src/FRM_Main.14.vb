@@ -42,7 +42,7 @@ Partial Public Class FRM_Main
 
     Private Sub btnDesignSectionInfo_Click(sender As Object, e As EventArgs) Handles DesignSectionInfoButton.Click
 
-        Dim Site As String = Project3D.DesignSections(SelectedLoadCase).Name
+        Dim Site As String = CountryLookup.Project3D.DesignSections(SelectedLoadCase).Name
 
         Dim iCount As Integer
 
@@ -51,7 +51,7 @@ Partial Public Class FRM_Main
         Try
             For iCount = 0 To DesignSectionTabs.TabCount() - 1
                 If DesignSectionTabs.TabPages.Item(iCount).Text = Site Then
-                    DesignSectionTabs.TabPages.Item(iCount).Text = Project3D.DesignSections(SelectedLoadCase).Name
+                    DesignSectionTabs.TabPages.Item(iCount).Text = CountryLookup.Project3D.DesignSections(SelectedLoadCase).Name
                 End If
             Next
         Catch ex As Exception
@@ -60,7 +60,7 @@ Partial Public Class FRM_Main
 
 
         Try
-            Update_TreeALL(SectionTree, False, 0, False)
+            SummaryTableBuilder.Update_TreeALL(SectionTree, False, 0, False)
 
         Catch ex As Exception
 
@@ -412,7 +412,7 @@ Partial Public Class FRM_Main
 
             CutoffDepth = TransparencyScrollBar.Value
 
-            If (ShowGridNumbers) = True And Project3D.DesignSections(SelectedLoadCase).IsCalculated Then
+            If (ShowGridNumbers) = True And CountryLookup.Project3D.DesignSections(SelectedLoadCase).IsCalculated Then
                 refreshViews()
             End If
 
@@ -429,7 +429,7 @@ Partial Public Class FRM_Main
 
             ShowGridNumbers = ModelTransparentToggle.Pressed
 
-            If (ShowGridNumbers) = True And Project3D.DesignSections(SelectedLoadCase).IsCalculated Then
+            If (ShowGridNumbers) = True And CountryLookup.Project3D.DesignSections(SelectedLoadCase).IsCalculated Then
 
                 refreshViews()
             End If
@@ -441,7 +441,7 @@ Partial Public Class FRM_Main
 
     Private Sub RBTN_Print_Screen_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles PrintScreenButton.Click
 
-        Dim vReport As DevExpress.XtraReports.UI.XtraReport = createCurrentScreenReport(SelectedLoadCase, Project3D.DesignSections(SelectedLoadCase).CurrentStage)
+        Dim vReport As DevExpress.XtraReports.UI.XtraReport = ReportModule.createCurrentScreenReport(SelectedLoadCase, CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage)
         If vReport Is Nothing = False Then
             Dim tool As New DevExpress.XtraReports.UI.ReportPrintTool(vReport)
             CType(tool.PreviewForm, DevExpress.XtraPrinting.Preview.PrintPreviewFormExBase).SaveState = False
@@ -535,7 +535,7 @@ Partial Public Class FRM_Main
                                 If Path.GetUpperBound(0) > 2 Then
 
 
-                                    SelectedTreeStageEdit(Path(3), Project3D.DesignSections(Path(1)),
+                                    SelectedTreeStageEdit(Path(3), CountryLookup.Project3D.DesignSections(Path(1)),
                                                           Path(1), SectionTree)
 
                                 End If
@@ -543,14 +543,14 @@ Partial Public Class FRM_Main
                             Case 1
                                 msg = msg
                                 If Path.GetUpperBound(0) > 2 Then
-                                    Dim TempFrm As New FRM_HelicalPileSupport(Path(3), Project3D.DesignSections(Path(1)).CurrentStage, Path(1), isWall)
+                                    Dim TempFrm As New FRM_HelicalPileSupport(Path(3), CountryLookup.Project3D.DesignSections(Path(1)).CurrentStage, Path(1), isWall)
                                     Try
                                         TempFrm.Dispose()
                                     Catch ex As Exception
 
                                     End Try
                                     Try
-                                        Update_TreeALL(SectionTree, False, 0, True)
+                                        SummaryTableBuilder.Update_TreeALL(SectionTree, False, 0, True)
 
                                     Catch ex As Exception
 
@@ -561,7 +561,7 @@ Partial Public Class FRM_Main
 
                                 If Path.GetUpperBound(0) > 2 Then
 
-                                    Dim vFrmInfluenceGroup As New FRM_LoadGroup(Project3D.DesignSections(Path(1)).Anchors3(Path(3)).MyLoads, 0)
+                                    Dim vFrmInfluenceGroup As New FRM_LoadGroup(CountryLookup.Project3D.DesignSections(Path(1)).Anchors3(Path(3)).MyLoads, 0)
                                     Try
                                         vFrmInfluenceGroup.Dispose()
                                     Catch ex As Exception
@@ -569,7 +569,7 @@ Partial Public Class FRM_Main
                                     End Try
 
                                     Try
-                                        Update_TreeALL(SectionTree, False, 0, True)
+                                        SummaryTableBuilder.Update_TreeALL(SectionTree, False, 0, True)
 
                                     Catch ex As Exception
 
@@ -580,9 +580,9 @@ Partial Public Class FRM_Main
                                 If Path.GetUpperBound(0) > 2 Then
                                     Select Case Path.GetUpperBound(0)
                                         Case 3
-                                            Dim pp As New FootingDesignForm(-1, Path(3), 0, Project3D.DesignSections(Path(1)).CurrentStage, False, 0, 0, 0, Path(1))
+                                            Dim pp As New FootingDesignForm(-1, Path(3), 0, CountryLookup.Project3D.DesignSections(Path(1)).CurrentStage, False, 0, 0, 0, Path(1))
                                             Try
-                                                Update_TreeALL(SectionTree, False, 0, True)
+                                                SummaryTableBuilder.Update_TreeALL(SectionTree, False, 0, True)
                                             Catch ex As Exception
 
                                             End Try
@@ -590,12 +590,12 @@ Partial Public Class FRM_Main
                                         Case 4
 
                                             Dim isShell As Boolean
-                                            Dim TempFrm As New FRM_HelicalPileSupport(Project3D.DesignSections(Path(1)).Footings(Path(3)).ShellCollection(Path(4)).MyFootingShell.f_BottomCoating,
-                                                                                         Project3D.DesignSections(Path(1)).CurrentStage, isShell, Path(1), Project3D.DesignSections(Path(1)).Footings(Path(3)).ShellCollection(Path(4)).MyFootingShell.g_FootingSupport)
+                                            Dim TempFrm As New FRM_HelicalPileSupport(CountryLookup.Project3D.DesignSections(Path(1)).Footings(Path(3)).ShellCollection(Path(4)).MyFootingShell.f_BottomCoating,
+                                                                                         CountryLookup.Project3D.DesignSections(Path(1)).CurrentStage, isShell, Path(1), CountryLookup.Project3D.DesignSections(Path(1)).Footings(Path(3)).ShellCollection(Path(4)).MyFootingShell.g_FootingSupport)
 
                                             If TempFrm.GetValues Then
                                                 Try
-                                                    Update_TreeALL(SectionTree, False, 0, True)
+                                                    SummaryTableBuilder.Update_TreeALL(SectionTree, False, 0, True)
 
                                                 Catch ex As Exception
 
@@ -617,7 +617,7 @@ Partial Public Class FRM_Main
 
                         End Try
                         Try
-                            Update_TreeALL(SectionTree, False, 2, True)
+                            SummaryTableBuilder.Update_TreeALL(SectionTree, False, 2, True)
 
                         Catch ex As Exception
 
@@ -635,7 +635,7 @@ Partial Public Class FRM_Main
 
                         End Try
                         Try
-                            Update_TreeALL(SectionTree, False, 1, True)
+                            SummaryTableBuilder.Update_TreeALL(SectionTree, False, 1, True)
 
                         Catch ex As Exception
 
@@ -643,8 +643,8 @@ Partial Public Class FRM_Main
 
                         Try
                             Dim SelIndex As Integer
-                            SelIndex = Project3D.DesignSections(SelectedLoadCase).BoringIndex - 1
-                            Update_BoringListElegant(BoringBox, Project3D.Borings)
+                            SelIndex = CountryLookup.Project3D.DesignSections(SelectedLoadCase).BoringIndex - 1
+                            Update_BoringListElegant(BoringBox, CountryLookup.Project3D.Borings)
                             BoringBox.SelectedIndex = SelIndex
                         Catch ex As Exception
 
@@ -665,7 +665,7 @@ Partial Public Class FRM_Main
                                 End Try
 
                                 Try
-                                    Update_TreeALL(SectionTree, False, BinaryResources.GetInt(43), True)
+                                    SummaryTableBuilder.Update_TreeALL(SectionTree, False, BinaryResources.GetInt(43), True)
 
                                 Catch ex As Exception
 

@@ -9,8 +9,8 @@ Partial Public Class FRM_Main
 
         Dim byTab As Boolean = True
 
-        If Not Project3D.DesignSections(SelectedLoadCase).IsCalculated Then
-            If StageCount = 1 Then
+        If Not MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).IsCalculated Then
+            If UnitConversions.StageCount = 1 Then
                 msgstr = AppTitle & frm_MainPilePy.Messages(98)
                 hg = frm_MainPilePy.Messages(70)
             Else
@@ -27,8 +27,8 @@ Partial Public Class FRM_Main
                     index = -1 'all sections, not one
                     byTab = False
                     'check that all sections are calculated
-                    For k As Integer = 0 To Project3D.DesignSections.GetUpperBound(0)
-                        If Not Project3D.DesignSections(k).IsCalculated Then
+                    For k As Integer = 0 To MOD_3D_Project.Project3D.DesignSections.GetUpperBound(0)
+                        If Not MOD_3D_Project.Project3D.DesignSections(k).IsCalculated Then
                             hg = frm_MainPilePy.Messages(70)
                             hg = hg & frm_MainPilePy.Messages(71)
                             MsgBox(hg, MsgBoxStyle.OkOnly, AppTitle & frm_MainPilePy.Messages(99))
@@ -61,30 +61,30 @@ Partial Public Class FRM_Main
         Dim unit As Integer
         If Not ShowWizard Then
             Dim index As Integer = SelectedLoadCase
-            index = GetMyDSparent(Project3D.DesignSections, index)
+            index = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, index)
             unit = MeasurementUnitsComboBox.SelectedIndex + 1
             Try
-                If Project3D.DesignSections(SelectedLoadCase).d.UnitSystem = unit Then
+                If MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).d.UnitSystem = unit Then
 
                 Else
                     Dim hg As MsgBoxResult = MsgBox(frm_MainPilePy.Messages(87) & frm_MainPilePy.Messages(168), MsgBoxStyle.YesNo, frm_MainPilePy.Messages(83))
                     If Not hg = vbYes Then
-                        MeasurementUnitsComboBox.SelectedIndex = Project3D.DesignSections(SelectedLoadCase).d.UnitSystem - 1
+                        MeasurementUnitsComboBox.SelectedIndex = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).d.UnitSystem - 1
                         GoTo RefreshOnly
                     Else
-                        ModifyUnitsNew(Project3D.DesignSections(index).d.UnitSystem - 1, unit - 1, MaterialTable, True, Project3D.DesignSections, True)
+                        UnitConversions.ModifyUnitsNew(MOD_3D_Project.Project3D.DesignSections(index).d.UnitSystem - 1, unit - 1, MaterialTable, True, MOD_3D_Project.Project3D.DesignSections, True)
                     End If
 
-                    SetUpUSrebars(Rebars(), Project3D.DesignSections(index).d.UnitSystem)
+                    SlabDesign.SetUpUSrebars(CountryLookup.Rebars(), MOD_3D_Project.Project3D.DesignSections(index).d.UnitSystem)
 
-                    SetUpMETRICrebars(Rebars(), Project3D.DesignSections(index).d.UnitSystem)
+                    SlabDesign.SetUpMETRICrebars(CountryLookup.Rebars(), MOD_3D_Project.Project3D.DesignSections(index).d.UnitSystem)
 
                 End If
             Catch ex As Exception
 
             End Try
             Try
-                Update_DesignSectionElegant(DesignSectionList, Project3D.DesignSections)
+                Update_DesignSectionElegant(DesignSectionList, CountryLookup.Project3D.DesignSections)
             Catch ex As Exception
 
             End Try
@@ -101,7 +101,7 @@ RefreshOnly:
 
     Private Sub RBTM_Drained_Drained_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DrainedDrainedButton.Click
         Dim nam3 As String
-        If StageCount = 1 Then
+        If UnitConversions.StageCount = 1 Then
             nam3 = frm_MainPilePy.Messages(125)
         Else
             nam3 = frm_MainPilePy.Messages(147)
@@ -117,7 +117,7 @@ RefreshOnly:
 
     Private Sub RBTM_Drained_Undrained_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DrainedUndrainedButton.Click
         Dim nam2 As String
-        If StageCount = 1 Then
+        If UnitConversions.StageCount = 1 Then
             nam2 = frm_MainPilePy.Messages(120)
         Else
             nam2 = frm_MainPilePy.Messages(149)
@@ -133,7 +133,7 @@ RefreshOnly:
 
     Private Sub RBTM_Drained_SelectUndrained_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DrainedSelectUndrainedButton.Click
         Dim ng As String
-        If StageCount = 1 Then
+        If UnitConversions.StageCount = 1 Then
             ng = frm_MainPilePy.Messages(124)
         Else
             ng = frm_MainPilePy.Messages(150)
@@ -151,16 +151,16 @@ RefreshOnly:
         Dim index As Integer
         Try
             index = SelectedLoadCase
-            index = GetMyDSparent(Project3D.DesignSections, index)
-            Dim ind As Integer = Project3D.DesignSections(SelectedLoadCase).b
-            Project3D.DesignSections(index).Stages(ind).UndrainedAnalysis = 0
+            index = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, index)
+            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).b
+            MOD_3D_Project.Project3D.DesignSections(index).Stages(ind).UndrainedAnalysis = 0
             SecondaryDropDown.SmallImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedDrainedButton.SmallImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
             SecondaryDropDown.LargeImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedDrainedButton.LargeImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
 
         Catch ez As Exception
 
         End Try
-        ExamineAllLinks(index, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(index, MOD_3D_Project.Project3D.DesignSections)
         Call refreshViews()
         Me.Invalidate()
 
@@ -170,15 +170,15 @@ RefreshOnly:
         Dim index As Integer
         Try
             index = SelectedLoadCase
-            index = GetMyDSparent(Project3D.DesignSections, index)
-            Dim ind As Integer = Project3D.DesignSections(SelectedLoadCase).b
-            Project3D.DesignSections(index).Stages(ind).UndrainedAnalysis = 1
+            index = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, index)
+            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).b
+            MOD_3D_Project.Project3D.DesignSections(index).Stages(ind).UndrainedAnalysis = 1
             SecondaryDropDown.SmallImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedUndrainedButton.SmallImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
             SecondaryDropDown.LargeImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedUndrainedButton.LargeImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
         Catch ez As Exception
 
         End Try
-        ExamineAllLinks(index, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(index, MOD_3D_Project.Project3D.DesignSections)
 
         Call refreshViews()
         Me.Invalidate()
@@ -188,15 +188,15 @@ RefreshOnly:
         Dim index As Integer
         Try
             index = SelectedLoadCase
-            index = GetMyDSparent(Project3D.DesignSections, index)
-            Dim ind As Integer = Project3D.DesignSections(SelectedLoadCase).b
-            Project3D.DesignSections(index).Stages(ind).UndrainedAnalysis = 3
+            index = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, index)
+            Dim ind As Integer = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).b
+            MOD_3D_Project.Project3D.DesignSections(index).Stages(ind).UndrainedAnalysis = 3
             SecondaryDropDown.SmallImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedSelectUndrainedButton.SmallImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
             SecondaryDropDown.LargeImages.SetImage(Elegant.Ui.RibbonGroupState.Normal, DrainedSelectUndrainedButton.LargeImages.GetImage(Elegant.Ui.RibbonGroupState.Normal))
         Catch ez As Exception
 
         End Try
-        ExamineAllLinks(index, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(index, MOD_3D_Project.Project3D.DesignSections)
 
         Call refreshViews()
         Me.Invalidate()
@@ -208,7 +208,7 @@ RefreshOnly:
 #Region "Edit section Name"
 
     Private Sub MNU_Sections_Edit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditSectionsButton.Click, EditSectionsMenuItem.Click
-        Dim name As String = Project3D.DesignSections(SelectedLoadCase).Name
+        Dim name As String = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).Name
 
         Me.editSectionName(SelectedLoadCase)
     End Sub
@@ -216,9 +216,9 @@ RefreshOnly:
     Private Sub editSectionName(a As Integer)
         Try
             Dim id As Integer = a
-            Dim name As String = Project3D.DesignSections(id).Name
+            Dim name As String = MOD_3D_Project.Project3D.DesignSections(id).Name
             Dim msg, hg As String
-            If StageCount = 1 Then
+            If UnitConversions.StageCount = 1 Then
                 hg = frm_MainPilePy.Messages(185)
                 msg = frm_MainPilePy.Messages(184)
             Else
@@ -227,9 +227,9 @@ RefreshOnly:
             End If
             Dim ed As FRM_GenericInput = New FRM_GenericInput(hg, msg, Project3D.DesignSections(id).Name)
             If ed.ShowDialog = Windows.Forms.DialogResult.OK And ed.getValue <> "" Then
-                Project3D.DesignSections(id).Name = ed.getValue()
+                MOD_3D_Project.Project3D.DesignSections(id).Name = ed.getValue()
                 Try
-                    Update_DesignSectionElegant(DesignSectionList, Project3D.DesignSections)
+                    Update_DesignSectionElegant(DesignSectionList, CountryLookup.Project3D.DesignSections)
                 Catch ex As Exception
 
                 End Try
@@ -237,14 +237,14 @@ RefreshOnly:
                 Try
                     For ik As Integer = 0 To DesignSectionTabs.TabCount - 1
                         If DesignSectionTabs.TabPages(ik).Text = txt Then
-                            DesignSectionTabs.TabPages(ik).Text = Project3D.DesignSections(id).Name
+                            DesignSectionTabs.TabPages(ik).Text = MOD_3D_Project.Project3D.DesignSections(id).Name
                         End If
                     Next
                 Catch ex As Exception
 
                 End Try
                 Try
-                    Update_TreeALL(SectionTree, False, 0, True)
+                    SummaryTableBuilder.Update_TreeALL(SectionTree, False, 0, True)
                 Catch ex As Exception
 
                 End Try
@@ -261,20 +261,20 @@ RefreshOnly:
 #Region "Add new section"
     Private Sub btnDesignSectionAdd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AddDesignSectionMenuItem.Click, AddSectionButton.Click
         Me.addNewDesignSection(-1)
-        Me.AddNewViewForDS(Project3D.DesignSections.GetUpperBound(0))
+        Me.AddNewViewForDS(MOD_3D_Project.Project3D.DesignSections.GetUpperBound(0))
 
-        Dim ik As Integer = DesignSections().GetUpperBound(0)
+        Dim ik As Integer = CountryLookup.DesignSections().GetUpperBound(0)
         Try
-            Project3D.DesignSections(ik).u(0).oen.GeneratePlatePositions(True, Project3D.co)
+            MOD_3D_Project.Project3D.DesignSections(ik).u(0).oen.GeneratePlatePositions(True, MOD_3D_Project.Project3D.co)
         Catch ex As Exception
 
         End Try
         Try
 
-            Update_TreeALL(SectionTree, False, 0, True)
+            SummaryTableBuilder.Update_TreeALL(SectionTree, False, 0, True)
 
 
-            UpdateNewGUIdesignSection(Project3D.DesignSections(ik), Project3D.DesignSections(ik).Stages(Project3D.DesignSections(ik).b))
+            UpdateNewGUIdesignSection(MOD_3D_Project.Project3D.DesignSections(ik), MOD_3D_Project.Project3D.DesignSections(ik).Stages(MOD_3D_Project.Project3D.DesignSections(ik).b))
 
         Catch ex As Exception
 
@@ -287,32 +287,32 @@ RefreshOnly:
         Dim d2 As Integer
 
         Try
-            d1 = DesignSections().GetUpperBound(0)
+            d1 = CountryLookup.DesignSections().GetUpperBound(0)
             If a < 0 Then
-                Call ADD_DesignSection(Project3D.DesignSections, False) 'add a DesignSection
+                Call SummaryTableBuilder.ADD_DesignSection(MOD_3D_Project.Project3D.DesignSections, False) 'add a DesignSection
             Else
-                Call ADD_DesignSection(Project3D.DesignSections, a, True) 'add a DesignSection
+                Call SummaryTableBuilder.ADD_DesignSection(MOD_3D_Project.Project3D.DesignSections, a, True) 'add a DesignSection
             End If
         Catch exx As Exception
 
         End Try
         Try
-            Project3D.DesignSections(Project3D.DesignSections.GetUpperBound(0)).u(0).oen.GeneratePlatePositions(True, Project3D.co)
+            MOD_3D_Project.Project3D.DesignSections(MOD_3D_Project.Project3D.DesignSections.GetUpperBound(0)).u(0).oen.GeneratePlatePositions(True, MOD_3D_Project.Project3D.co)
         Catch ex As Exception
 
         End Try
 
         Try
-            d2 = DesignSections().GetUpperBound(0)
+            d2 = CountryLookup.DesignSections().GetUpperBound(0)
             If d2 > d1 Then
                 Dim fm As New FormMainNew(d2)
-                Dim newTabPage As System.Windows.Forms.TabPage = New System.Windows.Forms.TabPage(Project3D.DesignSections(d2).Name)
+                Dim newTabPage As System.Windows.Forms.TabPage = New System.Windows.Forms.TabPage(MOD_3D_Project.Project3D.DesignSections(d2).Name)
                 newTabPage.Controls.Add(fm)
                 fm.Dock = System.Windows.Forms.DockStyle.Fill
 
                 DesignSectionTabs.TabPages.Add(newTabPage)
                 DesignSectionTabs.SelectTab(newTabPage)
-                Project3D.DesignSections(d2).al = newTabPage
+                MOD_3D_Project.Project3D.DesignSections(d2).al = newTabPage
 
                 tabFormHash.Add(newTabPage, fm)
             End If
@@ -322,7 +322,7 @@ RefreshOnly:
         Try
             'add GUI item in Section LIST
             If d2 > d1 Then
-                Update_DesignSectionElegant(DesignSectionList, Project3D.DesignSections)
+                Update_DesignSectionElegant(DesignSectionList, CountryLookup.Project3D.DesignSections)
                 DesignSectionList.SelectedIndices.Clear()
                 DesignSectionList.SelectedIndices.Add(d2)
                 SelectedLoadCase = d2
@@ -332,9 +332,9 @@ RefreshOnly:
 
         Try
 
-            Call Update_TreeALL(SectionTree, False, 0, True)
+            Call SummaryTableBuilder.Update_TreeALL(SectionTree, False, 0, True)
 
-            UpdateNewGUIdesignSection(Project3D.DesignSections(d2), Project3D.DesignSections(d2).Stages(Project3D.DesignSections(d2).b))
+            UpdateNewGUIdesignSection(MOD_3D_Project.Project3D.DesignSections(d2), MOD_3D_Project.Project3D.DesignSections(d2).Stages(MOD_3D_Project.Project3D.DesignSections(d2).b))
 
         Catch ex As Exception
 
@@ -349,7 +349,7 @@ RefreshOnly:
     Private Sub MNU_Section_AddAsNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddAsNewSectionMenuItem.Click
         Dim ik As Integer = Math.Max(SelectedLoadCase, 0)
         addNewDesignSection(ik)
-        Me.AddNewViewForDS(Project3D.DesignSections.GetUpperBound(0))
+        Me.AddNewViewForDS(MOD_3D_Project.Project3D.DesignSections.GetUpperBound(0))
         updateSectionListImages()
     End Sub
 

@@ -46,26 +46,26 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow Then
         Else
             Try
-                Dim myds As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-                Dim mystage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
-                Dim index1 = Project3D.DesignSections(myds).Stages(mystage).Props.BearingCapacityFormulation
+                Dim myds As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+                Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
+                Dim index1 = CountryLookup.Project3D.DesignSections(myds).Stages(mystage).Props.BearingCapacityFormulation
 
                 Dim index2 = Me.BearingFormulaBox.SelectedIndex
 
                 If index1 <> index2 Then
                     Dim st1 As Integer = mystage
                     Dim st2 As Integer = st1
-                    If Me.ApplyToAllStages(Project3D.DesignSections(myds)) Then
+                    If Me.ApplyToAllStages(CountryLookup.Project3D.DesignSections(myds)) Then
                         st1 = 0
-                        st2 = Project3D.DesignSections(myds).Stages.Count - 1
+                        st2 = CountryLookup.Project3D.DesignSections(myds).Stages.Count - 1
                     End If
                     For st As Integer = st1 To st2
-                        Project3D.DesignSections(myds).Stages(st).Props.BearingCapacityFormulation = CInt(index2)
+                        CountryLookup.Project3D.DesignSections(myds).Stages(st).Props.BearingCapacityFormulation = CInt(index2)
                     Next
                     Dim kl = CStr(Me.BearingFormulaBox.Items(index2))
                     Me.BearingFormulaBox.Text = kl
 
-                    ExamineAllLinks(myds, Project3D.DesignSections)
+                    SummaryTableBuilder.ExamineAllLinks(myds, CountryLookup.Project3D.DesignSections)
                     Me.refreshViews()
                     Me.Invalidate()
                 End If
@@ -77,26 +77,26 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow Then
         Else
             Try
-                Dim myds As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-                Dim mystage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
-                Dim index1 = Project3D.DesignSections(myds).Stages(mystage).Props.Shaft_Friction_Method
+                Dim myds As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+                Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
+                Dim index1 = CountryLookup.Project3D.DesignSections(myds).Stages(mystage).Props.Shaft_Friction_Method
 
                 Dim index2 = Me.CylinderMethodBox.SelectedIndex
 
                 If index1 <> index2 Then
                     Dim st1 As Integer = mystage
                     Dim st2 As Integer = st1
-                    If Me.ApplyToAllStages(Project3D.DesignSections(myds)) Then
+                    If Me.ApplyToAllStages(CountryLookup.Project3D.DesignSections(myds)) Then
                         st1 = 0
-                        st2 = Project3D.DesignSections(myds).Stages.Count - 1
+                        st2 = CountryLookup.Project3D.DesignSections(myds).Stages.Count - 1
                     End If
                     For st As Integer = st1 To st2
-                        Project3D.DesignSections(myds).Stages(st).Props.Shaft_Friction_Method = CInt(index2)
+                        CountryLookup.Project3D.DesignSections(myds).Stages(st).Props.Shaft_Friction_Method = CInt(index2)
                     Next
                     Dim kl = CStr(Me.CylinderMethodBox.Items(index2))
                     Me.CylinderMethodBox.Text = kl
 
-                    ExamineAllLinks(myds, Project3D.DesignSections)
+                    SummaryTableBuilder.ExamineAllLinks(myds, CountryLookup.Project3D.DesignSections)
                     Me.refreshViews()
                     Me.Invalidate()
                 End If
@@ -108,9 +108,9 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow Then
         Else
             Try
-                Dim myds As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-                Dim mystage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
-                Dim index1 = Project3D.DesignSections(myds).Stages(mystage).Props.DrilledPile_MethodSideRock
+                Dim myds As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+                Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
+                Dim index1 = CountryLookup.Project3D.DesignSections(myds).Stages(mystage).Props.DrilledPile_MethodSideRock
 
                 Dim index2 = Me.DrilledPileSideRockComboBox.SelectedIndex
 
@@ -119,17 +119,17 @@ Partial Public Class FRM_Main
                     Dim st2 As Integer = st1
                     If index2 = BinaryResources.GetInt(16) Then MsgBox(txt_ATT & "The following approach may overestimates side resistance and it is adopted for compatibility with techniques already in use in east Asia countries (Japan, China, Taiwan), United States that are gaining recognition in Europe.", MsgBoxStyle.OkOnly, AppTitle & txt_ATT & "CAUTIONS")
 
-                    If Me.ApplyToAllStages(Project3D.DesignSections(myds)) Then
+                    If Me.ApplyToAllStages(CountryLookup.Project3D.DesignSections(myds)) Then
                         st1 = 0
-                        st2 = Project3D.DesignSections(myds).Stages.Count - 1
+                        st2 = CountryLookup.Project3D.DesignSections(myds).Stages.Count - 1
                     End If
                     For st As Integer = st1 To st2
-                        Project3D.DesignSections(myds).Stages(st).Props.DrilledPile_MethodSideRock = CInt(index2)
+                        CountryLookup.Project3D.DesignSections(myds).Stages(st).Props.DrilledPile_MethodSideRock = CInt(index2)
                     Next
                     Dim kl = CStr(Me.DrilledPileSideRockComboBox.Items(index2))
                     Me.DrilledPileSideRockComboBox.Text = kl
 
-                    ExamineAllLinks(myds, Project3D.DesignSections)
+                    SummaryTableBuilder.ExamineAllLinks(myds, CountryLookup.Project3D.DesignSections)
                     Me.refreshViews()
                     Me.Invalidate()
                 End If
@@ -142,26 +142,26 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow Then
         Else
             Try
-                Dim myds As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-                Dim mystage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+                Dim myds As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+                Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
 
                 Dim index2 = Me.AdhesionModeBox.SelectedIndex
 
-                If Project3D.DesignSections(myds).Stages(mystage).Props.oef.Adhesion_Mode <> index2 Then
+                If CountryLookup.Project3D.DesignSections(myds).Stages(mystage).Props.oef.Adhesion_Mode <> index2 Then
                     Dim st1 As Integer = mystage
                     Dim st2 As Integer = st1
-                    If Me.ApplyToAllStages(Project3D.DesignSections(myds)) Then
+                    If Me.ApplyToAllStages(CountryLookup.Project3D.DesignSections(myds)) Then
                         st1 = 0
-                        st2 = Project3D.DesignSections(myds).Stages.Count - 1
+                        st2 = CountryLookup.Project3D.DesignSections(myds).Stages.Count - 1
                     End If
                     For st As Integer = st1 To st2
-                        Project3D.DesignSections(myds).Stages(st).Props.oef.Adhesion_Mode = Me.AdhesionModeBox.SelectedIndex
+                        CountryLookup.Project3D.DesignSections(myds).Stages(st).Props.oef.Adhesion_Mode = Me.AdhesionModeBox.SelectedIndex
                     Next
                     Dim kl = CStr(Me.AdhesionModeBox.Items(index2))
                     Me.AdhesionModeBox.SelectedItem = kl
 
 
-                    ExamineAllLinks(myds, Project3D.DesignSections)
+                    SummaryTableBuilder.ExamineAllLinks(myds, CountryLookup.Project3D.DesignSections)
                     Me.refreshViews()
                     Me.Invalidate()
                 End If
@@ -178,25 +178,25 @@ Partial Public Class FRM_Main
             myDS = SelectedLoadCase
 
 
-            myDS = GetMyDSparent(Project3D.DesignSections, myDS)
+            myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, myDS)
 
-            Dim mystage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim kl As Boolean = ExamineCorrosionCheck.Checked
-            If kl = Project3D.DesignSections(myDS).Stages(mystage).Props.ExamineDesignLife Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.ExamineDesignLife Then
                 Return
             End If
 
             Dim st1 As Integer = mystage
             Dim st2 As Integer = st1
-            If ApplyToAllStages(Project3D.DesignSections(myDS)) Then
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
                 st1 = 0
-                st2 = Project3D.DesignSections(myDS).Stages.Count - 1
+                st2 = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
             End If
 
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    Project3D.DesignSections(myDS).Stages(st).Props.ExamineDesignLife = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.ExamineDesignLife = kl
 
                 Next
             Catch ex As Exception
@@ -204,7 +204,7 @@ Partial Public Class FRM_Main
         Catch ex As Exception
         End Try
 
-        ExamineAllLinks(myDS, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(myDS, CountryLookup.Project3D.DesignSections)
         Me.refreshViews()
 
         Me.Invalidate()
@@ -213,26 +213,26 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow Then
         Else
             Try
-                Dim myds As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-                Dim mystage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
-                Dim index1 = Project3D.DesignSections(myds).Stages(mystage).Props.PileSTRcode
+                Dim myds As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+                Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
+                Dim index1 = CountryLookup.Project3D.DesignSections(myds).Stages(mystage).Props.PileSTRcode
 
                 Dim index2 = Me.PileStrMethodBox.SelectedIndex - 1
 
                 If index1 <> index2 Then
                     Dim st1 As Integer = mystage
                     Dim st2 As Integer = st1
-                    If Me.ApplyToAllStages(Project3D.DesignSections(myds)) Then
+                    If Me.ApplyToAllStages(CountryLookup.Project3D.DesignSections(myds)) Then
                         st1 = 0
-                        st2 = Project3D.DesignSections(myds).Stages.Count - 1
+                        st2 = CountryLookup.Project3D.DesignSections(myds).Stages.Count - 1
                     End If
                     For st As Integer = st1 To st2
-                        Project3D.DesignSections(myds).Stages(st).Props.PileSTRcode = CInt(index2)
+                        CountryLookup.Project3D.DesignSections(myds).Stages(st).Props.PileSTRcode = CInt(index2)
                     Next
                     Dim kl = CStr(Me.PileStrMethodBox.Items(index2 + 1))
                     Me.PileStrMethodBox.Text = kl
 
-                    ExamineAllLinks(myds, Project3D.DesignSections)
+                    SummaryTableBuilder.ExamineAllLinks(myds, CountryLookup.Project3D.DesignSections)
                     Me.refreshViews()
                     Me.Invalidate()
                 End If
@@ -245,23 +245,23 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow Then
         Else
             Try
-                Dim myds As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-                Dim mystage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+                Dim myds As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+                Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
                 Dim index2 = Me.CorMethodComboBox.SelectedIndex
 
-                If Project3D.DesignSections(myds).Stages(mystage).Props.CorrosionApproach <> index2 Then
+                If CountryLookup.Project3D.DesignSections(myds).Stages(mystage).Props.CorrosionApproach <> index2 Then
                     Dim st1 As Integer = mystage
                     Dim st2 As Integer = st1
-                    If Me.ApplyToAllStages(Project3D.DesignSections(myds)) Then
+                    If Me.ApplyToAllStages(CountryLookup.Project3D.DesignSections(myds)) Then
                         st1 = 0
-                        st2 = Project3D.DesignSections(myds).Stages.Count - 1
+                        st2 = CountryLookup.Project3D.DesignSections(myds).Stages.Count - 1
                     End If
                     For st As Integer = st1 To st2
-                        Project3D.DesignSections(myds).Stages(st).Props.CorrosionApproach = CInt(index2)
+                        CountryLookup.Project3D.DesignSections(myds).Stages(st).Props.CorrosionApproach = CInt(index2)
                     Next
                     Dim kl = CStr(Me.CorMethodComboBox.Items(index2))
                     Me.CorMethodComboBox.Text = kl
-                    ExamineAllLinks(myds, Project3D.DesignSections)
+                    SummaryTableBuilder.ExamineAllLinks(myds, CountryLookup.Project3D.DesignSections)
                     Me.refreshViews()
                     Me.Invalidate()
                 End If
@@ -277,29 +277,29 @@ Partial Public Class FRM_Main
             myDS = SelectedLoadCase
 
 
-            myDS = GetMyDSparent(Project3D.DesignSections, myDS)
-            mystage = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, myDS)
+            mystage = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
 
             Dim kl As Double = a.Text
             kl = Math.Max(kl, BinaryResources.GetDouble(8))
-            If kl = Project3D.DesignSections(myDS).Stages(mystage).Props.TimeDesign Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.TimeDesign Then
                 Return
             End If
 
 
             Dim st1 As Integer = mystage
             Dim st2 As Integer = st1
-            If ApplyToAllStages(Project3D.DesignSections(myDS)) Then
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
                 st1 = 0
 
-                st2 = Project3D.DesignSections(myDS).Stages.Count - 1
+                st2 = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
             End If
 
 
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    Project3D.DesignSections(myDS).Stages(st).Props.TimeDesign = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.TimeDesign = kl
 
 
                 Next
@@ -310,13 +310,13 @@ Partial Public Class FRM_Main
         Catch ex As Exception
 
             Try
-                DesignTimeTextBox.Text = Project3D.DesignSections(myDS).Stages(mystage).Props.TimeDesign
+                DesignTimeTextBox.Text = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.TimeDesign
             Catch exEE As Exception
                 DesignTimeTextBox.Text = BinaryResources.GetInt(54)
             End Try
         End Try
 
-        ExamineAllLinks(myDS, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(myDS, CountryLookup.Project3D.DesignSections)
         Me.refreshViews()
         Me.Invalidate()
     End Sub
@@ -330,13 +330,13 @@ Partial Public Class FRM_Main
         End Try
     End Sub
     Private Sub BTN_EditPile_Click(a As Object, b As System.EventArgs) Handles EditPileButton.Click
-        Dim mydS = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-        Dim mystage = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+        Dim mydS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+        Dim mystage = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
 
         Dim bb As New FRM_HelicalPileSupport(0, mystage, mydS, False)
         If bb.GetValues() Then
 
-            ExamineAllLinks(mydS, Project3D.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(mydS, CountryLookup.Project3D.DesignSections)
             Me.refreshViews()
 
             Me.Invalidate()
@@ -351,32 +351,32 @@ Partial Public Class FRM_Main
         Dim myDS As Integer
         Try
             myDS = SelectedLoadCase
-            myDS = GetMyDSparent(Project3D.DesignSections, myDS)
+            myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, myDS)
 
-            Dim mystage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim kl As Boolean = PerformSettlementCheck.Checked
-            If kl = Project3D.DesignSections(myDS).Stages(mystage).Props.PerformSettlementAnalysis Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.PerformSettlementAnalysis Then
                 Return
             End If
 
             Dim st1 As Integer = mystage
             Dim st2 As Integer = st1
-            If ApplyToAllStages(Project3D.DesignSections(myDS)) Then
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
                 st1 = 0
-                st2 = Project3D.DesignSections(myDS).Stages.Count - 1
+                st2 = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
             End If
 
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    Project3D.DesignSections(myDS).Stages(st).Props.PerformSettlementAnalysis = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.PerformSettlementAnalysis = kl
                 Next
             Catch ex As Exception
             End Try
         Catch ex As Exception
         End Try
 
-        ExamineAllLinks(myDS, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(myDS, CountryLookup.Project3D.DesignSections)
         Me.refreshViews()
 
         Me.Invalidate()
@@ -385,29 +385,29 @@ Partial Public Class FRM_Main
         Dim myDS As Integer
         Try
             myDS = SelectedLoadCase
-            myDS = GetMyDSparent(Project3D.DesignSections, myDS)
+            myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, myDS)
 
-            Dim mystage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim kl As Boolean = SettleUseOptCheckBox.Checked
-            If kl = Project3D.DesignSections(myDS).Stages(mystage).Props.Settlement_UseForOptimization Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.Settlement_UseForOptimization Then
                 Return
             End If
 
             Dim st1 As Integer = 0
-            Dim st2 As Integer = Project3D.DesignSections(myDS).Stages.Count - 1
+            Dim st2 As Integer = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
 
 
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    Project3D.DesignSections(myDS).Stages(st).Props.Settlement_UseForOptimization = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.Settlement_UseForOptimization = kl
                 Next
             Catch ex As Exception
             End Try
         Catch ex As Exception
         End Try
 
-        ExamineAllLinks(myDS, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(myDS, CountryLookup.Project3D.DesignSections)
         Me.refreshViews()
 
         Me.Invalidate()
@@ -416,32 +416,32 @@ Partial Public Class FRM_Main
         Dim myDS As Integer
         Try
             myDS = SelectedLoadCase
-            myDS = GetMyDSparent(Project3D.DesignSections, myDS)
+            myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, myDS)
 
-            Dim mystage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim kl As Boolean = DefineCapFromPyCheck.Checked
-            If kl = Project3D.DesignSections(myDS).Stages(mystage).Props.DefineCapFromSettlement Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.DefineCapFromSettlement Then
                 Return
             End If
 
             Dim st1 As Integer = mystage
             Dim st2 As Integer = st1
-            If ApplyToAllStages(Project3D.DesignSections(myDS)) Then
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
                 st1 = 0
-                st2 = Project3D.DesignSections(myDS).Stages.Count - 1
+                st2 = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
             End If
 
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    Project3D.DesignSections(myDS).Stages(st).Props.DefineCapFromSettlement = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.DefineCapFromSettlement = kl
                 Next
             Catch ex As Exception
             End Try
         Catch ex As Exception
         End Try
 
-        ExamineAllLinks(myDS, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(myDS, CountryLookup.Project3D.DesignSections)
         Me.refreshViews()
 
         Me.Invalidate()
@@ -450,32 +450,32 @@ Partial Public Class FRM_Main
         Dim myDS As Integer
         Try
             myDS = SelectedLoadCase
-            myDS = GetMyDSparent(Project3D.DesignSections, myDS)
+            myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, myDS)
 
-            Dim mystage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            Dim mystage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim kl As Boolean = SettlementCorrosionCheck.Checked
-            If kl = Project3D.DesignSections(myDS).Stages(mystage).Props.Settlement_IncludeCorrosion Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.Settlement_IncludeCorrosion Then
                 Return
             End If
 
             Dim st1 As Integer = mystage
             Dim st2 As Integer = st1
-            If ApplyToAllStages(Project3D.DesignSections(myDS)) Then
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
                 st1 = 0
-                st2 = Project3D.DesignSections(myDS).Stages.Count - 1
+                st2 = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
             End If
 
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    Project3D.DesignSections(myDS).Stages(st).Props.Settlement_IncludeCorrosion = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.Settlement_IncludeCorrosion = kl
                 Next
             Catch ex As Exception
             End Try
         Catch ex As Exception
         End Try
 
-        ExamineAllLinks(myDS, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(myDS, CountryLookup.Project3D.DesignSections)
         Me.refreshViews()
 
         Me.Invalidate()
@@ -485,7 +485,7 @@ Partial Public Class FRM_Main
         Dim bb As New FRM_PileCriteria
 
         If bb.GetVals Then
-            ResetALLDesignSections(DesignSections)
+            SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections)
             Me.refreshViews()
 
             Me.Invalidate()
@@ -499,29 +499,29 @@ Partial Public Class FRM_Main
             myDS = SelectedLoadCase
 
 
-            myDS = GetMyDSparent(Project3D.DesignSections, myDS)
-            mystage = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, myDS)
+            mystage = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
 
             Dim kl As Double = a.Text
             kl = Math.Max(kl, BinaryResources.GetDouble(102))
             kl = Math.Min(kl, BinaryResources.GetDouble(93))
-            If kl = Project3D.DesignSections(myDS).Stages(mystage).Props.Settlement_Shaft_RM Then
+            If kl = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.Settlement_Shaft_RM Then
                 Return
             End If
 
 
             Dim st1 As Integer = mystage
             Dim st2 As Integer = st1
-            If ApplyToAllStages(Project3D.DesignSections(myDS)) Then
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
                 st1 = 0
-                st2 = Project3D.DesignSections(myDS).Stages.Count - 1
+                st2 = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
             End If
 
 
             Try
                 Dim st As Integer
                 For st = st1 To st2
-                    Project3D.DesignSections(myDS).Stages(st).Props.Settlement_Shaft_RM = kl
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(st).Props.Settlement_Shaft_RM = kl
 
                 Next
             Catch ex As Exception
@@ -530,13 +530,13 @@ Partial Public Class FRM_Main
         Catch ex As Exception
 
             Try
-                RmTextBox.Text = Project3D.DesignSections(myDS).Stages(mystage).Props.Settlement_Shaft_RM
+                RmTextBox.Text = CountryLookup.Project3D.DesignSections(myDS).Stages(mystage).Props.Settlement_Shaft_RM
             Catch exEE As Exception
                 RmTextBox.Text = BinaryResources.GetInt(15)
             End Try
         End Try
 
-        ExamineAllLinks(myDS, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(myDS, CountryLookup.Project3D.DesignSections)
         Me.refreshViews()
         Me.Invalidate()
     End Sub

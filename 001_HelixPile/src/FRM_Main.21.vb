@@ -24,17 +24,17 @@ Partial Public Class FRM_Main
         Dim Ymax As Double
         Try
             x = UnitConversions.SelectedLoadCase
-            x = GetMyDSparent(Project3D.DesignSections, x)
-            ccurvetype = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+            x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, x)
+            ccurvetype = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Ymax = a.Value
-            If Ymax = Project3D.DesignSections(x).Stages(ccurvetype).GeneralInfo.Settlement_Ymax Then Exit Sub
+            If Ymax = CountryLookup.Project3D.DesignSections(x).Stages(ccurvetype).GeneralInfo.Settlement_Ymax Then Exit Sub
 
             i01 = 0
-            i02 = Project3D.DesignSections(x).Stages.Count - 1
+            i02 = CountryLookup.Project3D.DesignSections(x).Stages.Count - 1
             Try
 
                 For i03 = i01 To i02
-                    Project3D.DesignSections(x).Stages(i03).GeneralInfo.Settlement_Ymax = Ymax
+                    CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.Settlement_Ymax = Ymax
                 Next
             Catch ex As Exception
             End Try
@@ -42,13 +42,13 @@ Partial Public Class FRM_Main
         Catch ex As Exception
 
             Try
-                Me.YmaxTextBox.Text = Project3D.DesignSections(x).Stages(ccurvetype).GeneralInfo.Settlement_Ymax
+                Me.YmaxTextBox.Text = CountryLookup.Project3D.DesignSections(x).Stages(ccurvetype).GeneralInfo.Settlement_Ymax
             Catch
                 Me.YmaxTextBox.Text = BinaryResources.GetInt(3)
             End Try
         End Try
 
-        ExamineAllLinks(x, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(x, CountryLookup.Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
     End Sub
@@ -69,24 +69,24 @@ Partial Public Class FRM_Main
         Dim Settlement_Aeffect As Double
         Try
             x = UnitConversions.SelectedLoadCase
-            x = GetMyDSparent(Project3D.DesignSections, x)
-            ccurvetype = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+            x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, x)
+            ccurvetype = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Settlement_Aeffect = a.Value
             Settlement_Aeffect = Math.Max(Settlement_Aeffect, BinaryResources.GetDouble(9))
-            If Settlement_Aeffect = Project3D.DesignSections(x).Stages(ccurvetype).GeneralInfo.Settlement_Aeffect Then Exit Sub
+            If Settlement_Aeffect = CountryLookup.Project3D.DesignSections(x).Stages(ccurvetype).GeneralInfo.Settlement_Aeffect Then Exit Sub
 
 
             i01 = ccurvetype
             i02 = i01
-            If ApplyToAllStages(Project3D.DesignSections(x)) Then
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(x)) Then
                 i01 = 0
-                i02 = Project3D.DesignSections(x).Stages.Count - 1
+                i02 = CountryLookup.Project3D.DesignSections(x).Stages.Count - 1
             End If
 
             Try
 
                 For i03 = i01 To i02
-                    Project3D.DesignSections(x).Stages(i03).GeneralInfo.Settlement_Aeffect = Settlement_Aeffect
+                    CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.Settlement_Aeffect = Settlement_Aeffect
                 Next
             Catch ex As Exception
             End Try
@@ -94,13 +94,13 @@ Partial Public Class FRM_Main
         Catch ex As Exception
 
             Try
-                Me.AeffTextBox.Text = Project3D.DesignSections(x).Stages(ccurvetype).GeneralInfo.Settlement_Aeffect
+                Me.AeffTextBox.Text = CountryLookup.Project3D.DesignSections(x).Stages(ccurvetype).GeneralInfo.Settlement_Aeffect
             Catch
                 Me.AeffTextBox.Text = BinaryResources.GetInt(45)
             End Try
         End Try
 
-        ExamineAllLinks(x, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(x, CountryLookup.Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
     End Sub
@@ -130,9 +130,9 @@ Partial Public Class FRM_Main
     Private Sub TOG_CF_TAB_0_PressedChanged(ByVal a As Object, ByVal b As EventArgs) Handles CfTab0ToggleOne.Click, CfTab0ToggleTwo.Click, CfTab0ToggleThree.Click, CfTab0ToggleFour.Click, CfTabToggleFive.Click
         Dim x As Integer
         x = UnitConversions.SelectedLoadCase
-        x = GetMyDSparent(Project3D.DesignSections, x)
+        x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, x)
         Try
-            Project3D.DesignSections(x).CustomSoilLineTablePosition = a.Index
+            CountryLookup.Project3D.DesignSections(x).CustomSoilLineTablePosition = a.Index
         Catch ex As Exception
 
         End Try
@@ -149,19 +149,19 @@ Partial Public Class FRM_Main
 
         Dim cct As Integer
         cct = UnitConversions.SelectedLoadCase
-        Dim curvetype As Integer = Project3D.DesignSections(cct).CurrentStage
+        Dim curvetype As Integer = CountryLookup.Project3D.DesignSections(cct).CurrentStage
 
 
         Dim BATCH As New PileAnalysisModule4.PileAnalyzer
 
         FileUtilities.DefaultLog.StartFile()
         BATCH.PerformLateralAnalysisOneStageBasic(curvetype, _
-                                                    Project3D.DesignSections(cct).Stages(curvetype).GeneralInfo.LateralSettings.AnalysisType, _
-                                                    Project3D.DesignSections(cct), _
+                                                    CountryLookup.Project3D.DesignSections(cct).Stages(curvetype).GeneralInfo.LateralSettings.AnalysisType, _
+                                                    CountryLookup.Project3D.DesignSections(cct), _
                                                     BinaryResources.GetDouble(9), _
                                                     -1, _
                                                     False, _
-                                                    Project3D, _
+                                                    CountryLookup.Project3D, _
                                                     True)
         FileUtilities.DefaultLog.CloseFile()
 
@@ -170,12 +170,12 @@ Partial Public Class FRM_Main
 
     Private Sub BTN_LATERAL_ASSUME_Click(ByVal a As Object, ByVal b As EventArgs) Handles LateralAssumeButton.Click
 
-        Dim curvetype As Integer = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+        Dim curvetype As Integer = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
         Dim mydialog As New FRM_LateralPileAnalysis(UnitConversions.SelectedLoadCase, curvetype)
 
         If mydialog.GetValues Then
-            UpdateNewGUIdesignSection(Project3D.DesignSections(UnitConversions.SelectedLoadCase), Project3D.DesignSections(UnitConversions.SelectedLoadCase).Stages(curvetype))
+            UpdateNewGUIdesignSection(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase), CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Stages(curvetype))
         End If
 
     End Sub
@@ -187,10 +187,10 @@ Partial Public Class FRM_Main
                 Dim cc4, x, i01, i02, i03, value_selected As Integer
                 Dim myvaluetext As String
                 Dim myvalue As Boolean
-                x = GetMyDSparent(Project3D.DesignSections, UnitConversions.SelectedLoadCase)
-                cc4 = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+                x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+                cc4 = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
-                Dim currentvalue As Boolean = Project3D.DesignSections(x).Stages(cc4).GeneralInfo.LateralSettings.HeadIsFixedForRotation
+                Dim currentvalue As Boolean = CountryLookup.Project3D.DesignSections(x).Stages(cc4).GeneralInfo.LateralSettings.HeadIsFixedForRotation
 
                 value_selected = Me.FixityComboBox.SelectedIndex
                 If value_selected = 1 Then myvalue = True
@@ -198,20 +198,20 @@ Partial Public Class FRM_Main
 
                     i01 = cc4
                     i02 = i01
-                    If ApplyToAllStages(Project3D.DesignSections(x)) Then
+                    If ApplyToAllStages(CountryLookup.Project3D.DesignSections(x)) Then
                         i01 = 0
-                        i02 = Project3D.DesignSections(x).Stages.Count - 1
+                        i02 = CountryLookup.Project3D.DesignSections(x).Stages.Count - 1
                     End If
 
                     For i03 = i01 To i02
-                        Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralSettings.HeadIsFixedForRotation = myvalue
+                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralSettings.HeadIsFixedForRotation = myvalue
                     Next
                     myvaluetext = Me.FixityComboBox.Items(value_selected)
                     Me.LateralNoCyclesTextBox.Visible = myvalue
                     Me.FixityComboBox.Text = myvaluetext
 
 
-                    ExamineAllLinks(x, Project3D.DesignSections)
+                    SummaryTableBuilder.ExamineAllLinks(x, CountryLookup.Project3D.DesignSections)
                     refreshViews()
                     Me.Invalidate()
 
@@ -227,10 +227,10 @@ Partial Public Class FRM_Main
             Try
                 Dim cc4, x, i01, i02, i03, value_selected, myvalue As Integer
                 Dim myvaluetext As String
-                x = GetMyDSparent(Project3D.DesignSections, UnitConversions.SelectedLoadCase)
-                cc4 = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+                x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+                cc4 = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
-                Dim currentvalue As Integer = Project3D.DesignSections(x).Stages(cc4).GeneralInfo.LateralSettings.MomentDirectionXX
+                Dim currentvalue As Integer = CountryLookup.Project3D.DesignSections(x).Stages(cc4).GeneralInfo.LateralSettings.MomentDirectionXX
 
                 myvalue = Me.MomentXXComboBox.SelectedIndex - 1
 
@@ -238,20 +238,20 @@ Partial Public Class FRM_Main
 
                     i01 = cc4
                     i02 = i01
-                    If ApplyToAllStages(Project3D.DesignSections(x)) Then
+                    If ApplyToAllStages(CountryLookup.Project3D.DesignSections(x)) Then
                         i01 = 0
-                        i02 = Project3D.DesignSections(x).Stages.Count - 1
+                        i02 = CountryLookup.Project3D.DesignSections(x).Stages.Count - 1
                     End If
 
                     For i03 = i01 To i02
-                        Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralSettings.MomentDirectionXX = myvalue
+                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralSettings.MomentDirectionXX = myvalue
                     Next
                     value_selected = Me.MomentXXComboBox.SelectedIndex
                     myvaluetext = Me.MomentXXComboBox.Items(value_selected)
                     Me.MomentXXComboBox.Text = myvaluetext
 
 
-                    ExamineAllLinks(x, Project3D.DesignSections)
+                    SummaryTableBuilder.ExamineAllLinks(x, CountryLookup.Project3D.DesignSections)
                     refreshViews()
                     Me.Invalidate()
 
@@ -267,10 +267,10 @@ Partial Public Class FRM_Main
             Try
                 Dim cc4, x, i01, i02, i03, value_selected, myvalue As Integer
                 Dim myvaluetext As String
-                x = GetMyDSparent(Project3D.DesignSections, UnitConversions.SelectedLoadCase)
-                cc4 = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+                x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+                cc4 = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
-                Dim currentvalue As Integer = Project3D.DesignSections(x).Stages(cc4).GeneralInfo.LateralSettings.MomentDirectionYY
+                Dim currentvalue As Integer = CountryLookup.Project3D.DesignSections(x).Stages(cc4).GeneralInfo.LateralSettings.MomentDirectionYY
 
                 myvalue = Me.MomentYYComboBox.SelectedIndex - 1
 
@@ -278,20 +278,20 @@ Partial Public Class FRM_Main
 
                     i01 = cc4
                     i02 = i01
-                    If ApplyToAllStages(Project3D.DesignSections(x)) Then
+                    If ApplyToAllStages(CountryLookup.Project3D.DesignSections(x)) Then
                         i01 = 0
-                        i02 = Project3D.DesignSections(x).Stages.Count - 1
+                        i02 = CountryLookup.Project3D.DesignSections(x).Stages.Count - 1
                     End If
 
                     For i03 = i01 To i02
-                        Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralSettings.MomentDirectionYY = myvalue
+                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralSettings.MomentDirectionYY = myvalue
                     Next
                     value_selected = Me.MomentYYComboBox.SelectedIndex
                     myvaluetext = Me.MomentYYComboBox.Items(value_selected)
                     Me.MomentYYComboBox.Text = myvaluetext
 
 
-                    ExamineAllLinks(x, Project3D.DesignSections)
+                    SummaryTableBuilder.ExamineAllLinks(x, CountryLookup.Project3D.DesignSections)
                     refreshViews()
                     Me.Invalidate()
 
@@ -308,10 +308,10 @@ Partial Public Class FRM_Main
                 Dim cc4, x, i01, i02, i03, value_selected As Integer
                 Dim myvaluetext As String
                 Dim myvalue As Boolean
-                x = GetMyDSparent(Project3D.DesignSections, UnitConversions.SelectedLoadCase)
-                cc4 = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+                x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+                cc4 = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
-                Dim currentvalue As Boolean = Project3D.DesignSections(x).Stages(cc4).GeneralInfo.LateralSettings.IsCyclicLoading
+                Dim currentvalue As Boolean = CountryLookup.Project3D.DesignSections(x).Stages(cc4).GeneralInfo.LateralSettings.IsCyclicLoading
 
                 value_selected = Me.LateralLoadTypeComboBox.SelectedIndex
                 If value_selected = 1 Then myvalue = True
@@ -319,19 +319,19 @@ Partial Public Class FRM_Main
 
                     i01 = cc4
                     i02 = i01
-                    If ApplyToAllStages(Project3D.DesignSections(x)) Then
+                    If ApplyToAllStages(CountryLookup.Project3D.DesignSections(x)) Then
                         i01 = 0
-                        i02 = Project3D.DesignSections(x).Stages.Count - 1
+                        i02 = CountryLookup.Project3D.DesignSections(x).Stages.Count - 1
                     End If
 
                     For i03 = i01 To i02
-                        Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralSettings.IsCyclicLoading = myvalue
+                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralSettings.IsCyclicLoading = myvalue
                     Next
                     myvaluetext = Me.LateralLoadTypeComboBox.Items(value_selected)
                     Me.LateralLoadTypeComboBox.Text = myvaluetext
 
 
-                    ExamineAllLinks(x, Project3D.DesignSections)
+                    SummaryTableBuilder.ExamineAllLinks(x, CountryLookup.Project3D.DesignSections)
                     refreshViews()
                     Me.Invalidate()
 
@@ -353,27 +353,27 @@ Partial Public Class FRM_Main
                 Dim Ymax As Integer
 
                 x = UnitConversions.SelectedLoadCase
-                x = GetMyDSparent(Project3D.DesignSections, x)
-                ccurvetype = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+                x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, x)
+                ccurvetype = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
 
 
-                Dim currentvalue As Integer = Project3D.DesignSections(x).Stages(ccurvetype).GeneralInfo.LateralSettings.NoCycles
+                Dim currentvalue As Integer = CountryLookup.Project3D.DesignSections(x).Stages(ccurvetype).GeneralInfo.LateralSettings.NoCycles
                 Ymax = CInt(Me.LateralNoCyclesTextBox.Text)
 
                 If Not currentvalue = Ymax Then
 
                     i01 = ccurvetype
                     i02 = i01
-                    If ApplyToAllStages(Project3D.DesignSections(x)) Then
+                    If ApplyToAllStages(CountryLookup.Project3D.DesignSections(x)) Then
                         i01 = 0
-                        i02 = Project3D.DesignSections(x).Stages.Count - 1
+                        i02 = CountryLookup.Project3D.DesignSections(x).Stages.Count - 1
                     End If
 
                     For i03 = i01 To i02
-                        Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralSettings.NoCycles = Ymax
+                        CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.LateralSettings.NoCycles = Ymax
                     Next
 
-                    ExamineAllLinks(x, Project3D.DesignSections)
+                    SummaryTableBuilder.ExamineAllLinks(x, CountryLookup.Project3D.DesignSections)
 
                     refreshViews()
                     Me.Invalidate()
@@ -400,11 +400,11 @@ Partial Public Class FRM_Main
 
 
         If mydialog.GetValues Then
-            ResetALLDesignSections(DesignSections)
+            SummaryTableBuilder.ResetALLDesignSections(MOD_3D_Project.DesignSections)
 
         End If
 
-        Update_LoadTestListElegant(Me.FilterBox, LoadTestRecordsLat)
+        Update_LoadTestListElegant(Me.FilterBox, CountryLookup.LoadTestRecordsLat)
 
         refreshViews()
 
@@ -418,13 +418,13 @@ Partial Public Class FRM_Main
                 Dim x As Integer
 
                 Dim cct As Integer
-                x = GetMyDSparent(Project3D.DesignSections, UnitConversions.SelectedLoadCase)
+                x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, UnitConversions.SelectedLoadCase)
 
-                Dim currentvalue As Integer = Project3D.DesignSections(x).Stages(Project3D.DesignSections(x).CurrentStage).LateralLoadTestIndex
+                Dim currentvalue As Integer = CountryLookup.Project3D.DesignSections(x).Stages(CountryLookup.Project3D.DesignSections(x).CurrentStage).LateralLoadTestIndex
                 cct = Me.FilterBox.SelectedIndex - 1
                 If Not currentvalue = cct Then
 
-                    Project3D.DesignSections(x).Stages(Project3D.DesignSections(x).CurrentStage).LateralLoadTestIndex = cct
+                    CountryLookup.Project3D.DesignSections(x).Stages(CountryLookup.Project3D.DesignSections(x).CurrentStage).LateralLoadTestIndex = cct
                     Me.FilterBox.Text = Me.LoadTestComboBox.Items(cct + 1)
                     refreshViews()
                     Me.Invalidate()
@@ -445,8 +445,8 @@ Partial Public Class FRM_Main
         Dim mydialog As New CptForm(IndexSelected)
 
         If mydialog.GetvaluesB Then
-            ResetCalculatedDesignSection(DesignSections)
-            Update_CPTListElegant(Me.CptComboBox, Project3D.CPTRecords)
+            ResetCalculatedDesignSection(MOD_3D_Project.DesignSections)
+            Update_CPTListElegant(Me.CptComboBox, CountryLookup.Project3D.CPTRecords)
         End If
 
     End Sub
@@ -463,9 +463,9 @@ Partial Public Class FRM_Main
 
     Private Sub BTN_SelectSoilCode_Click(ByVal a As Object, ByVal b As EventArgs) Handles SelectSoilCodeButton.Click
         Try
-            Dim mydialog As New FRM_Select_SoilCode(Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage, UnitConversions.SelectedLoadCase)
+            Dim mydialog As New FRM_Select_SoilCode(CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage, UnitConversions.SelectedLoadCase)
             If mydialog.GetVals Then
-                ResetCalculatedDesignSection(Project3D.DesignSections(UnitConversions.SelectedLoadCase), False)
+                ResetCalculatedDesignSection(MOD_3D_Project.Project3D.DesignSections(UnitConversions.SelectedLoadCase), False)
             End If
         Catch ex As Exception
         End Try
@@ -500,8 +500,8 @@ Partial Public Class FRM_Main
         gr = False
         Me.CodeDropDown.SmallImages.SetImage(CType(0, Elegant.Ui.RibbonGroupState), Me.CodeButton.SmallImages.GetImage(CType(0, Elegant.Ui.RibbonGroupState)))
         Me.CodeDropDown.LargeImages.SetImage(CType(0, Elegant.Ui.RibbonGroupState), Me.CodeButton.LargeImages.GetImage(CType(0, Elegant.Ui.RibbonGroupState)))
-        AnalisysCodeSelection(bh, cc4, AnswerD2, hr, gr, UnitConversions.SelectedLoadCase)
-        ResetCalculatedDesignSection(Project3D.DesignSections(UnitConversions.SelectedLoadCase), False)
+        SummaryTableBuilder.AnalisysCodeSelection(bh, cc4, AnswerD2, hr, gr, UnitConversions.SelectedLoadCase)
+        ResetCalculatedDesignSection(MOD_3D_Project.Project3D.DesignSections(UnitConversions.SelectedLoadCase), False)
 
         Me.AnalysisLabel.Text = Me.AnalysisLabel.Tag & en_passant
         refreshViews()
@@ -518,26 +518,26 @@ Partial Public Class FRM_Main
 
         Try
             x = UnitConversions.SelectedLoadCase
-            x = GetMyDSparent(Project3D.DesignSections, x)
+            x = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, x)
             Dim y, i01, i02, i03 As Integer
-            y = Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
+            y = CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage
             Dim value_sptBased As Boolean = Me.EsoilFromSptCheckBox.Checked
 
-            If value_sptBased = Project3D.DesignSections(x).Stages(y).GeneralInfo.Soil_EstimateE_FromSPT Then Exit Sub
+            If value_sptBased = CountryLookup.Project3D.DesignSections(x).Stages(y).GeneralInfo.Soil_EstimateE_FromSPT Then Exit Sub
 
-            Project3D.DesignSections(x).Options.EstimateEFromSpt = value_sptBased
+            CountryLookup.Project3D.DesignSections(x).Options.EstimateEFromSpt = value_sptBased
 
             i01 = y
             i02 = i01
-            If ApplyToAllStages(Project3D.DesignSections(x)) Then
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(x)) Then
                 i01 = 0
-                i02 = Project3D.DesignSections(x).Stages.Count - 1
+                i02 = CountryLookup.Project3D.DesignSections(x).Stages.Count - 1
             End If
 
             Try
 
                 For i03 = i01 To i02
-                    Project3D.DesignSections(x).Stages(i03).GeneralInfo.Soil_EstimateE_FromSPT = value_sptBased
+                    CountryLookup.Project3D.DesignSections(x).Stages(i03).GeneralInfo.Soil_EstimateE_FromSPT = value_sptBased
                 Next
             Catch ex As Exception
             End Try
@@ -545,7 +545,7 @@ Partial Public Class FRM_Main
         Catch ex As Exception
         End Try
 
-        ExamineAllLinks(x, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(x, CountryLookup.Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
 

@@ -10,24 +10,24 @@ Partial Public Class FRM_Main
         Dim myDS As Integer
         Try
             myDS = SelectedLoadCase
-            myDS = GetMyDSparent(Project3D.DesignSections, myDS)
-            Dim Stg As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, myDS)
+            Dim Stg As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim val As Boolean = OcrKoFromSptCheckBox.Checked
-            If val = Project3D.DesignSections(myDS).Stages(Stg).TABI.Soil_EstimateOCR_FromSPT Then Exit Sub
-            Project3D.DesignSections(myDS).Options.Soil_EstimateOCR_FromSPT = val
+            If val = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).TABI.Soil_EstimateOCR_FromSPT Then Exit Sub
+            CountryLookup.Project3D.DesignSections(myDS).Options.Soil_EstimateOCR_FromSPT = val
             Dim lower As Integer = Stg : Dim upper As Integer = lower
-            If ApplyToAllStages(Project3D.DesignSections(myDS)) Then
-                lower = 0 : upper = Project3D.DesignSections(myDS).Stages.Count - 1
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
+                lower = 0 : upper = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
             End If
             Try
                 For i As Integer = lower To upper
-                    Project3D.DesignSections(myDS).Stages(i).TABI.Soil_EstimateOCR_FromSPT = val
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(i).TABI.Soil_EstimateOCR_FromSPT = val
                 Next
             Catch ex As Exception
             End Try
         Catch ex As Exception
         End Try
-        ExamineAllLinks(myDS, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(myDS, CountryLookup.Project3D.DesignSections)
         refreshViews() : Me.Invalidate()
     End Sub
 
@@ -35,24 +35,24 @@ Partial Public Class FRM_Main
         Dim myDS As Integer
         Try
             myDS = SelectedLoadCase
-            myDS = GetMyDSparent(Project3D.DesignSections, myDS)
-            Dim Stg As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, myDS)
+            Dim Stg As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim val As Boolean = SuFromSptCheckBox.Checked
-            If val = Project3D.DesignSections(myDS).Stages(Stg).TABI.Soil_EstimateSu_FromSPT Then Exit Sub
-            Project3D.DesignSections(myDS).Options.Soil_EstimateSu_FromSPT = val
+            If val = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).TABI.Soil_EstimateSu_FromSPT Then Exit Sub
+            CountryLookup.Project3D.DesignSections(myDS).Options.Soil_EstimateSu_FromSPT = val
             Dim lower As Integer = Stg : Dim upper As Integer = lower
-            If ApplyToAllStages(Project3D.DesignSections(myDS)) Then
-                lower = 0 : upper = Project3D.DesignSections(myDS).Stages.Count - 1
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
+                lower = 0 : upper = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
             End If
             Try
                 For i As Integer = lower To upper
-                    Project3D.DesignSections(myDS).Stages(i).TABI.Soil_EstimateSu_FromSPT = val
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(i).TABI.Soil_EstimateSu_FromSPT = val
                 Next
             Catch ex As Exception
             End Try
         Catch ex As Exception
         End Try
-        ExamineAllLinks(myDS, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(myDS, CountryLookup.Project3D.DesignSections)
         refreshViews() : Me.Invalidate()
     End Sub
 
@@ -60,28 +60,28 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim myDS As Integer
         Try
-            myDS = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-            Dim Stg As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
-            Dim oldindex As Integer = Project3D.DesignSections(myDS).Stages(Stg).TABI.SoilFrictionFromSPT
+            myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+            Dim Stg As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            Dim oldindex As Integer = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).TABI.SoilFrictionFromSPT
             Dim newindex As Integer = Max(SptFrictionComboBox.SelectedIndex, 0)
-            If newindex = Project3D.DesignSections(myDS).Stages(Stg).TABI.SoilFrictionFromSPT Then Exit Sub
+            If newindex = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).TABI.SoilFrictionFromSPT Then Exit Sub
             Dim lower As Integer = Stg
             Dim upper As Integer = lower
-            If ApplyToAllStages(Project3D.DesignSections(myDS)) Then
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
                 lower = 0
-                upper = Project3D.DesignSections(myDS).Stages.Count - 1
+                upper = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
             End If
             Try
-                Project3D.DesignSections(myDS).Options.SoilFrictionFromSPTL = newindex
+                CountryLookup.Project3D.DesignSections(myDS).Options.SoilFrictionFromSPTL = newindex
                 For i As Integer = lower To upper
-                    Project3D.DesignSections(myDS).Stages(i).TABI.SoilFrictionFromSPT = newindex
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(i).TABI.SoilFrictionFromSPT = newindex
                 Next
             Catch ex As Exception
             End Try
             SptFrictionComboBox.SelectedItem = SptFrictionComboBox.Items.Item(newindex)
         Catch ex As Exception
         End Try
-        ExamineAllLinks(myDS, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(myDS, CountryLookup.Project3D.DesignSections)
         refreshViews() : Me.Invalidate()
     End Sub
 
@@ -90,41 +90,41 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow Then Exit Sub
         Dim myDS As Integer
         Try
-            myDS = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-            Dim Stg As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
-            Dim oldindex As Integer = Project3D.DesignSections(myDS).Stages(Stg).TABI.Soil_EstimateRQD_FromRecord
+            myDS = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+            Dim Stg As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            Dim oldindex As Integer = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).TABI.Soil_EstimateRQD_FromRecord
             Dim newindex As Integer = Max(SoilEstRqdComboBox.SelectedIndex, 0)
-            If newindex = Project3D.DesignSections(myDS).Stages(Stg).TABI.Soil_EstimateRQD_FromRecord Then Exit Sub
+            If newindex = CountryLookup.Project3D.DesignSections(myDS).Stages(Stg).TABI.Soil_EstimateRQD_FromRecord Then Exit Sub
             Dim lower As Integer = Stg : Dim upper As Integer = lower
-            If ApplyToAllStages(Project3D.DesignSections(myDS)) Then
-                lower = 0 : upper = Project3D.DesignSections(myDS).Stages.Count - 1
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(myDS)) Then
+                lower = 0 : upper = CountryLookup.Project3D.DesignSections(myDS).Stages.Count - 1
             End If
             Try
                 For i As Integer = lower To upper
-                    Project3D.DesignSections(myDS).Stages(i).TABI.Soil_EstimateRQD_FromRecord = newindex
+                    CountryLookup.Project3D.DesignSections(myDS).Stages(i).TABI.Soil_EstimateRQD_FromRecord = newindex
                 Next
             Catch ex As Exception
             End Try
             SoilEstRqdComboBox.SelectedItem = SoilEstRqdComboBox.Items.Item(newindex)
         Catch ex As Exception
         End Try
-        ExamineAllLinks(myDS, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(myDS, CountryLookup.Project3D.DesignSections)
         refreshViews() : Me.Invalidate()
     End Sub
 
 
     Private Sub BTN_CheckMethods_Click(a As Object, b As EventArgs) Handles CheckMethodsButton.Click
-        If Project3D.DesignSections(SelectedLoadCase).NHsettingsAreSuggested = False Then
+        If CountryLookup.Project3D.DesignSections(SelectedLoadCase).NHsettingsAreSuggested = False Then
             If MsgBox("The N-Ntypes visible on the table do not match the designProgram's suggested Settings." & vbNewLine & vbNewLine &
             "Would you like to apply this recommended settings set for the various pile/lateral/Fd tabs?", MsgBoxStyle.YesNo,
             "Apply Suggested Settings") = MsgBoxResult.Yes Then
-                Project3D.DesignSections(SelectedLoadCase).ApplyAxialGeoSuggestedSettings()
+                CountryLookup.Project3D.DesignSections(SelectedLoadCase).ApplyAxialGeoSuggestedSettings()
             End If
         End If
-        If DesignSections.Count > 1 Then
+        If CountryLookup.DesignSections.Count > 1 Then
             If MsgBox("Apply similar settings to all entities of the same type in the project?", MsgBoxStyle.YesNo, "Apply Suggested Settings") = MsgBoxResult.Yes Then
-                For DS As Integer = 0 To Project3D.DesignSections.Count - 1
-                    Project3D.DesignSections(DS).ApplyAxialGeoSuggestedSettings()
+                For DS As Integer = 0 To CountryLookup.Project3D.DesignSections.Count - 1
+                    CountryLookup.Project3D.DesignSections(DS).ApplyAxialGeoSuggestedSettings()
                 Next
             End If
         End If
@@ -161,14 +161,14 @@ Partial Public Class FRM_Main
 
     Private Sub RBTM_STR_Standard_0_Click(a As Object, b As EventArgs) Handles StandardButton0.Click
         Dim UnTextTeing As String
-        If StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 60244) Else UnTextTeing = TextDecoder.Decode("", 58974)
+        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 60244) Else UnTextTeing = TextDecoder.Decode("", 58974)
         Dim i As Integer
         Dim RectangularTubeStandard As Integer = 0
         IsDesignMode = False
 
         Try
-            For i = 0 To Project3D.DesignSections.GetUpperBound(0)
-                Project3D.DesignSections(i).SizeStandard = CInt(RectangularTubeStandard)
+            For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(RectangularTubeStandard)
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
         Catch ex As Exception
@@ -180,14 +180,14 @@ Partial Public Class FRM_Main
 
     Private Sub RBTM_STR_Standard_1_Click(a As Object, b As EventArgs) Handles StandardButton1.Click
         Dim UnTextTeing As String
-        If StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 62128) Else UnTextTeing = TextDecoder.Decode("", 59793)
+        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 62128) Else UnTextTeing = TextDecoder.Decode("", 59793)
         Dim i As Integer
         Dim HSSStandard As Integer = 1
         IsDesignMode = False
         ReadCanadianSteelMemberDatabase = False
         Try
-            For i = 0 To Project3D.DesignSections.GetUpperBound(0)
-                Project3D.DesignSections(i).SizeStandard = CInt(HSSStandard)
+            For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(HSSStandard)
 
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
@@ -200,14 +200,14 @@ Partial Public Class FRM_Main
 
     Private Sub RBTM_STR_Standard_1_CAN_Click(a As Object, b As EventArgs) Handles StandardCanButton.Click
         Dim UnTextTeing As String
-        If StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 60355) Else UnTextTeing = TextDecoder.Decode("", 58175)
+        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 60355) Else UnTextTeing = TextDecoder.Decode("", 58175)
         Dim i As Integer
         Dim HSSStandard As Integer = 1
         IsDesignMode = False
         ReadCanadianSteelMemberDatabase = True
         Try
-            For i = 0 To Project3D.DesignSections.GetUpperBound(0)
-                Project3D.DesignSections(i).SizeStandard = CInt(HSSStandard)
+            For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(HSSStandard)
 
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
@@ -221,13 +221,13 @@ Partial Public Class FRM_Main
         IsDesignMode = True
         Dim UnTextTeing As String
 
-        If StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 58042) Else UnTextTeing = TextDecoder.Decode("", 58327)
+        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 58042) Else UnTextTeing = TextDecoder.Decode("", 58327)
         Dim i As Integer
         Dim PipestandardHelp As Integer = 3
         ReadCanadianSteelMemberDatabase = False
         Try
-            For i = 0 To Project3D.DesignSections.GetUpperBound(0)
-                Project3D.DesignSections(i).SizeStandard = CInt(PipestandardHelp)
+            For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(PipestandardHelp)
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
         Catch ex As Exception
@@ -239,14 +239,14 @@ Partial Public Class FRM_Main
 
     Private Sub RBTM_STR_Standard_3_Click(a As Object, b As EventArgs) Handles StandardButton3.Click
         Dim UnTextTeing As String
-        If StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 63060) Else UnTextTeing = TextDecoder.Decode("", 63641)
+        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 63060) Else UnTextTeing = TextDecoder.Decode("", 63641)
         Dim i As Integer
         Dim AISCisMetric As Integer = 2
         IsDesignMode = True
         ReadCanadianSteelMemberDatabase = False
         Try
-            For i = 0 To Project3D.DesignSections.GetUpperBound(0)
-                Project3D.DesignSections(i).SizeStandard = CInt(AISCisMetric)
+            For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(AISCisMetric)
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
         Catch ex As Exception
@@ -257,14 +257,14 @@ Partial Public Class FRM_Main
 
     Private Sub RBTM_STR_Standard_4_Click(a As Object, b As EventArgs) Handles StandardButton4.Click
         Dim UnTextTeing As String
-        If StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 57570) Else UnTextTeing = TextDecoder.Decode("", 60747)
+        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 57570) Else UnTextTeing = TextDecoder.Decode("", 60747)
         Dim i As Integer
         Dim WFMember As Integer = 15
         IsDesignMode = True
         ReadCanadianSteelMemberDatabase = False
         Try
-            For i = 0 To Project3D.DesignSections.GetUpperBound(0)
-                Project3D.DesignSections(i).SizeStandard = CInt(WFMember)
+            For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(WFMember)
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
         Catch ex As Exception
@@ -274,14 +274,14 @@ Partial Public Class FRM_Main
 
     Private Sub RBTM_STR_Standard_5_Click(a As Object, b As EventArgs) Handles StandardButton5.Click
         Dim UnTextTeing As String
-        If StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 62728) Else UnTextTeing = TextDecoder.Decode("", 61549)
+        If UnitConversions.StageCount = 1 Then UnTextTeing = TextDecoder.Decode("", 62728) Else UnTextTeing = TextDecoder.Decode("", 61549)
         Dim i As Integer
         Dim WWMember As Integer = 16
         IsDesignMode = True
         ReadCanadianSteelMemberDatabase = False
         Try
-            For i = 0 To Project3D.DesignSections.GetUpperBound(0)
-                Project3D.DesignSections(i).SizeStandard = CInt(WWMember)
+            For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
+                CountryLookup.Project3D.DesignSections(i).SizeStandard = CInt(WWMember)
             Next
             ModeDropDown.Text = ModeDropDown.Tag & UnTextTeing
         Catch ex As Exception
@@ -292,11 +292,11 @@ Partial Public Class FRM_Main
 
     Private Sub BTN_CPT_TipAdvanced_Click(a As Object, b As EventArgs) Handles TipAdvancedButton.Click
         Try
-            Dim myDS As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-            Dim stg As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            Dim myDS As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+            Dim stg As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim advFrm As New FRM_CPT_AdvancedTipMethods(myDS, stg)
             If advFrm.getVals Then
-                ExamineAllLinks(myDS, Project3D.DesignSections)
+                SummaryTableBuilder.ExamineAllLinks(myDS, CountryLookup.Project3D.DesignSections)
                 refreshViews() : Me.Invalidate()
             End If
         Catch ex As Exception
@@ -305,7 +305,7 @@ Partial Public Class FRM_Main
 
 
     Private Sub BTN_TrapezoidalLoads_Click(a As Object, b As EventArgs) Handles TrapezoidalLoadsButton.Click
-        Dim Tcal As New TrapSetupForm(Project3D.DesignSections(SelectedLoadCase).Anchors3(0).ALS, Project3D.DesignSections(SelectedLoadCase).Nstages)
+        Dim Tcal As New TrapSetupForm(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Anchors3(0).ALS, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Nstages)
         Tcal.ShowDialog()
         refreshViews()
     End Sub
@@ -315,11 +315,11 @@ Partial Public Class FRM_Main
         Dim user As String = CStr(a.Tag)
         Dim val As Integer = CInt(user)
         Try
-            Dim myDS As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-            If val <> Project3D.DesignSections(myDS).DeepFNDanalysisMode Then
-                Project3D.DesignSections(myDS).DeepFNDanalysisMode = val
-                ExamineAllLinks(myDS, Project3D.DesignSections)
-                Update_DesignSectionElegant(Me.DesignSectionList, Project3D.DesignSections)
+            Dim myDS As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+            If val <> CountryLookup.Project3D.DesignSections(myDS).DeepFNDanalysisMode Then
+                CountryLookup.Project3D.DesignSections(myDS).DeepFNDanalysisMode = val
+                SummaryTableBuilder.ExamineAllLinks(myDS, CountryLookup.Project3D.DesignSections)
+                Update_DesignSectionElegant(Me.DesignSectionList, CountryLookup.Project3D.DesignSections)
             End If
         Catch ex As Exception
         End Try
@@ -329,18 +329,18 @@ Partial Public Class FRM_Main
 
     Private Sub BTN_EDIT_PILE_CAP_Click(a As Object, b As EventArgs) Handles EditPileCapButton.Click
         Try
-            Dim thisDS As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-            If Project3D.DesignSections(thisDS).Footings.Count = 0 Then
+            Dim thisDS As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+            If CountryLookup.Project3D.DesignSections(thisDS).Footings.Count = 0 Then
                 Dim ret As MsgBoxResult = MsgBox("The DesignSection has no pile cap." & vbNewLine & "Does it have one?", MsgBoxStyle.YesNo, AppTitle & ": DeepPier Analysis Mode")
                 If ret = MsgBoxResult.No Then Exit Sub
                 Dim IG As Boolean = True
                 Dim GF As New FRM_PileCapWiz(thisDS, IG, 0)
                 If GF.GetVals = False Then Exit Sub
-                Project3D.DesignSections(thisDS).DeepFNDanalysisMode = 1
+                CountryLookup.Project3D.DesignSections(thisDS).DeepFNDanalysisMode = 1
                 Me.DeepModeToggle1.Pressed = True
             End If
 
-            Dim PileGroupCapEditor As New FootingDesignForm(1, 0, 0, Project3D.DesignSections(SelectedLoadCase).CurrentStage, False, 0, 0, 0, thisDS)
+            Dim PileGroupCapEditor As New FootingDesignForm(1, 0, 0, CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage, False, 0, 0, 0, thisDS)
             refreshViews()
         Catch ex As Exception
         End Try
@@ -349,12 +349,12 @@ Partial Public Class FRM_Main
 
     Private Sub BTN_PILE_CAP_WIZ_Click(a As Object, b As EventArgs) Handles PileCapWizardButton.Click
         Try
-            Dim thisDS As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim thisDS As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
             Dim IG As Boolean = True
             Dim GF As New FRM_PileCapWiz(thisDS, IG, 0)
             If GF.GetVals = False Then Exit Sub
-            Dim PileGroupCapEditor As New FootingDesignForm(1, 0, 0, Project3D.DesignSections(SelectedLoadCase).CurrentStage, False, 0, 0, 0, thisDS)
-            Project3D.DesignSections(thisDS).DeepFNDanalysisMode = 1
+            Dim PileGroupCapEditor As New FootingDesignForm(1, 0, 0, CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage, False, 0, 0, 0, thisDS)
+            CountryLookup.Project3D.DesignSections(thisDS).DeepFNDanalysisMode = 1
             refreshViews()
             Me.DeepModeToggle1.Pressed = True
         Catch ex As Exception
@@ -364,10 +364,10 @@ Partial Public Class FRM_Main
 
     Private Sub UpdatePileAnalysisProfileList()
         ProfileComboBox.Items.Clear()
-        If PileAnalysisProfiles Is Nothing = False Then
+        If MOD_PIleAnalysisProfile.PileAnalysisProfiles Is Nothing = False Then
 
-            For i As Integer = 0 To PileAnalysisProfiles.Count - 1
-                ProfileComboBox.Items.Add(PileAnalysisProfiles(i).Name)
+            For i As Integer = 0 To MOD_PIleAnalysisProfile.PileAnalysisProfiles.Count - 1
+                ProfileComboBox.Items.Add(MOD_PIleAnalysisProfile.PileAnalysisProfiles(i).Name)
             Next
             ProfileComboBox.SelectedIndex = 0
         End If
@@ -376,9 +376,9 @@ Partial Public Class FRM_Main
     Private Sub BTN_EditPileAnalysisProfile_Click(a As Object, b As EventArgs) Handles EditProfileButton.Click
         Dim index As Integer = ProfileComboBox.SelectedIndex
         index = Max(index, 0)
-        Dim SettingsWindow As New FRM_HelicalAnalysisSettings(PileAnalysisProfiles(index).H, -1, -1)
+        Dim SettingsWindow As New FRM_HelicalAnalysisSettings(MOD_PIleAnalysisProfile.PileAnalysisProfiles(index).H, -1, -1)
         If SettingsWindow.GetValues Then
-            ResetALLDesignSections(DesignSections)
+            SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections)
         End If
         refreshViews()
     End Sub

@@ -16,32 +16,32 @@ Partial Public Class FRM_Main
 
     Private Sub CBX_dynamicTimestepView_SelectedIndexChanged(sender As Object, e As EventArgs) Handles DynamicTimestepComboBox.SelectedIndexChanged
         Dim dsInd As Integer = SelectedLoadCase
-        Dim stageidx As Integer = Math.Max(0, Math.Min(Project3D.DesignSections(SelectedLoadCase).CurrentStage, Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
-        If Project3D.DesignSections(SelectedLoadCase).Stages(stageidx).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Dynamic And Project3D.DesignSections(SelectedLoadCase).IsCalculated Then
-            If Project3D.DesignSections(SelectedLoadCase).ModelType = FEModel.SSI_FEM_Cmd Then
-                If Project3D.DesignSections(SelectedLoadCase).DeepFNDanalysisMode = AnalysisModeFNDN.SSI_ Then
-                    copypileStressComponents(Project3D.DesignSections(SelectedLoadCase).Piles(0).Response.PileProfiles(stageidx).PYpileRES, Project3D.DesignSections(SelectedLoadCase).Piles(0).Response.PileProfiles(stageidx).PYpileResultLists(DynamicTimestepComboBox.SelectedIndex))
+        Dim stageidx As Integer = Math.Max(0, Math.Min(CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
+        If CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages(stageidx).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Dynamic And CountryLookup.Project3D.DesignSections(SelectedLoadCase).IsCalculated Then
+            If CountryLookup.Project3D.DesignSections(SelectedLoadCase).ModelType = FEModel.SSI_FEM_Cmd Then
+                If CountryLookup.Project3D.DesignSections(SelectedLoadCase).DeepFNDanalysisMode = AnalysisModeFNDN.SSI_ Then
+                    copypileStressComponents(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Piles(0).Response.PileProfiles(stageidx).PYpileRES, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Piles(0).Response.PileProfiles(stageidx).PYpileResultLists(DynamicTimestepComboBox.SelectedIndex))
                     Call refreshViews()
-                ElseIf Project3D.DesignSections(SelectedLoadCase).DeepFNDanalysisMode = AnalysisModeFNDN.StrFEMinterface Then
+                ElseIf CountryLookup.Project3D.DesignSections(SelectedLoadCase).DeepFNDanalysisMode = AnalysisModeFNDN.StrFEMinterface Then
                     If DynamicTimestepComboBox.SelectedIndex > -1 Then
-                        Project3D.DesignSections(SelectedLoadCase).Footings(0).SlabResults(stageidx) = Project3D.DesignSections(SelectedLoadCase).Footings(0).SlabResultHistory(stageidx)(DynamicTimestepComboBox.SelectedIndex)
-                        For jj As Integer = 0 To Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress.Count - 1
-                            copypileStressComponents(Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx).PYpileRES, Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx).PYpileResultLists(DynamicTimestepComboBox.SelectedIndex))
+                        CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).SlabResults(stageidx) = CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).SlabResultHistory(stageidx)(DynamicTimestepComboBox.SelectedIndex)
+                        For jj As Integer = 0 To CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress.Count - 1
+                            copypileStressComponents(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx).PYpileRES, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx).PYpileResultLists(DynamicTimestepComboBox.SelectedIndex))
 
-                            Dim int0nii As New PileModel
+                            Dim int0nii As New PileAnalysisModule2.PileModel
                             With int0nii
-                                .InterpolateStresspointfor3D(SATYPE.paxial, Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx), 0, 0, 0)
-                                Call int0nii.SetMaxMinStressPointVals(Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx))
+                                .InterpolateStresspointfor3D(SATYPE.paxial, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx), 0, 0, 0)
+                                Call int0nii.SetMaxMinStressPointVals(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Footings(0).FootingStress(jj).Pile.Response.PileProfiles(stageidx))
                             End With
                         Next
                     End If
                     refreshViews()
                 End If
             Else
-                If Project3D.DesignSections(SelectedLoadCase).ModelType = FEModel.External_FEM Then
+                If CountryLookup.Project3D.DesignSections(SelectedLoadCase).ModelType = FEModel.External_FEM Then
                     If DynamicTimestepComboBox.SelectedIndex > -1 Then
-                        Project3D.DesignSections(SelectedLoadCase).eq = DynamicTimestepComboBox.SelectedIndex
-                        Project3D.DesignSections(SelectedLoadCase).ImportOutputFEM(SelectedLoadCase)
+                        CountryLookup.Project3D.DesignSections(SelectedLoadCase).eq = DynamicTimestepComboBox.SelectedIndex
+                        CountryLookup.Project3D.DesignSections(SelectedLoadCase).ImportOutputFEM(SelectedLoadCase)
                         Call refreshViews()
                     End If
                 End If
@@ -92,11 +92,11 @@ Partial Public Class FRM_Main
         DynamicTimestepComboBox.Items.Clear()
 
         Dim dsInd As Integer = SelectedLoadCase
-        Dim stageidx As Integer = Math.Max(0, Math.Min(Project3D.DesignSections(SelectedLoadCase).CurrentStage, Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
-        If Project3D.DesignSections(SelectedLoadCase).Stages(stageidx).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Dynamic Then
+        Dim stageidx As Integer = Math.Max(0, Math.Min(CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
+        If CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages(stageidx).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Dynamic Then
             VideoRibbonGroup.Enabled = True
-            For i = 0 To Project3D.DesignSections(SelectedLoadCase).Stages(stageidx).StageInfo.ThisStageLoads.DYN_N - 1
-                DynamicTimestepComboBox.Items.Add("dt = " & i * Project3D.DesignSections(SelectedLoadCase).Stages(stageidx).StageInfo.ThisStageLoads.DYN_dt)
+            For i = 0 To CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages(stageidx).StageInfo.ThisStageLoads.DYN_N - 1
+                DynamicTimestepComboBox.Items.Add("dt = " & i * CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages(stageidx).StageInfo.ThisStageLoads.DYN_dt)
             Next
         End If
     End Sub
@@ -210,7 +210,7 @@ Partial Public Class FRM_Main
             fname = pileGroupFolder & "\reacts.txt"
             Call UnitConversions.WaitFileToOpen(fname)
             Call UnitConversions.WaitIfFileExists(pileGroupFolder & "\reacts.txt")
-            getPushoverFYpilegroup(pileGroupFolder, pileGroupSlabResults, 0)
+            AnalysisFileIO.getPushoverFYpilegroup(pileGroupFolder, pileGroupSlabResults, 0)
             If deletefiles = False Then
                 My.Computer.FileSystem.DeleteFile(pileGroupFolder & "\pu.txt")
             End If
@@ -237,13 +237,13 @@ Partial Public Class FRM_Main
     End Sub
     Private Sub BTN_DynamicSettings_Click(sender As Object, e As EventArgs) Handles DynamicSettingsButton.Click
         Dim DesignsectionInd As Integer = SelectedLoadCase
-        Dim st As Integer = Math.Max(0, Math.Min(Project3D.DesignSections(SelectedLoadCase).CurrentStage, Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
+        Dim st As Integer = Math.Max(0, Math.Min(CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages.Count - 1))
 
-        Dim frmeditfire As New FRM_DynamicAnalysisOptions(Project3D.DesignSections(DesignsectionInd), st)
+        Dim frmeditfire As New FRM_DynamicAnalysisOptions(CountryLookup.Project3D.DesignSections(DesignsectionInd), st)
         frmeditfire.ShowDialog()
         Try
-            Call ExamineAllLinks(DesignsectionInd, Project3D.DesignSections)
-            Update_DesignSectionElegant(DesignSectionList, Project3D.DesignSections)
+            Call SummaryTableBuilder.ExamineAllLinks(DesignsectionInd, CountryLookup.Project3D.DesignSections)
+            Update_DesignSectionElegant(DesignSectionList, CountryLookup.Project3D.DesignSections)
         Catch ex As Exception
 
         End Try
@@ -268,23 +268,23 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow Then Exit Sub
 
         Try
-            Dim parind As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-            Dim st As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
-            If Project3D.DesignSections(parind).Stages(st).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Winkler Then Exit Sub
+            Dim parind As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+            Dim st As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            If CountryLookup.Project3D.DesignSections(parind).Stages(st).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Winkler Then Exit Sub
             Dim chngeTo As Integer = AnalysisType.Winkler
             Dim StartStage As Integer = st, EndStage As Integer = st
-            If ApplyToAllStages(Project3D.DesignSections(parind)) Then
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(parind)) Then
                 StartStage = 0
-                EndStage = Project3D.DesignSections(parind).Stages.Count - 1
+                EndStage = CountryLookup.Project3D.DesignSections(parind).Stages.Count - 1
             End If
             For j = StartStage To EndStage
-                Project3D.DesignSections(parind).Stages(j).StageInfo.ThisStageLoads.AnalysisType = chngeTo
+                CountryLookup.Project3D.DesignSections(parind).Stages(j).StageInfo.ThisStageLoads.AnalysisType = chngeTo
 
             Next
             LatAnalysisTypeButton.Text = LatDefinedToggle.Text
             LatAnalysisTypeButton.DefaultLargeImage = LatDefinedToggle.DefaultLargeImage
             LatAnalysisTypeButton.DefaultSmallImage = LatDefinedToggle.DefaultSmallImage
-            Call ExamineAllLinks(parind, Project3D.DesignSections)
+            Call SummaryTableBuilder.ExamineAllLinks(parind, CountryLookup.Project3D.DesignSections)
 
             Call refreshViews()
             Me.Invalidate()
@@ -296,23 +296,23 @@ Partial Public Class FRM_Main
     Private Sub TOG_LAT_PUSHOVER_PressedChanged(sender As Object, e As EventArgs) Handles LatPushoverToggle.PressedChanged
         If MyTabsAreUpdatingNow Then Exit Sub
         Try
-            Dim parind As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-            Dim st As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
-            If Project3D.DesignSections(parind).Stages(st).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Push Then Exit Sub
+            Dim parind As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+            Dim st As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            If CountryLookup.Project3D.DesignSections(parind).Stages(st).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Push Then Exit Sub
             Dim chngeTo As Integer = AnalysisType.Push
             Dim StartStage As Integer = st, EndStage As Integer = st
-            If ApplyToAllStages(Project3D.DesignSections(parind)) Then
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(parind)) Then
                 StartStage = 0
-                EndStage = Project3D.DesignSections(parind).Stages.Count - 1
+                EndStage = CountryLookup.Project3D.DesignSections(parind).Stages.Count - 1
             End If
             For j = StartStage To EndStage
-                Project3D.DesignSections(parind).Stages(j).StageInfo.ThisStageLoads.AnalysisType = chngeTo
+                CountryLookup.Project3D.DesignSections(parind).Stages(j).StageInfo.ThisStageLoads.AnalysisType = chngeTo
 
             Next
             LatAnalysisTypeButton.Text = LatPushoverToggle.Text
             LatAnalysisTypeButton.DefaultLargeImage = LatPushoverToggle.DefaultLargeImage
             LatAnalysisTypeButton.DefaultSmallImage = LatPushoverToggle.DefaultSmallImage
-            Call ExamineAllLinks(parind, Project3D.DesignSections)
+            Call SummaryTableBuilder.ExamineAllLinks(parind, CountryLookup.Project3D.DesignSections)
 
             Call refreshViews()
             Me.Invalidate()
@@ -325,23 +325,23 @@ Partial Public Class FRM_Main
     Private Sub TOG_LAT_DYNAMIC_PressedChanged(sender As Object, e As EventArgs) Handles LatDynamicToggle.PressedChanged
         If MyTabsAreUpdatingNow Then Exit Sub
         Try
-            Dim parind As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-            Dim st As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
-            If Project3D.DesignSections(parind).Stages(st).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Dynamic Then Exit Sub
+            Dim parind As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+            Dim st As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            If CountryLookup.Project3D.DesignSections(parind).Stages(st).StageInfo.ThisStageLoads.AnalysisType = AnalysisType.Dynamic Then Exit Sub
             Dim chngeTo As Integer = AnalysisType.Dynamic
             Dim StartStage As Integer = st, EndStage As Integer = st
-            If ApplyToAllStages(Project3D.DesignSections(parind)) Then
+            If ApplyToAllStages(CountryLookup.Project3D.DesignSections(parind)) Then
                 StartStage = 0
-                EndStage = Project3D.DesignSections(parind).Stages.Count - 1
+                EndStage = CountryLookup.Project3D.DesignSections(parind).Stages.Count - 1
             End If
             For j = StartStage To EndStage
-                Project3D.DesignSections(parind).Stages(j).StageInfo.ThisStageLoads.AnalysisType = chngeTo
+                CountryLookup.Project3D.DesignSections(parind).Stages(j).StageInfo.ThisStageLoads.AnalysisType = chngeTo
 
             Next
             LatAnalysisTypeButton.Text = LatDynamicToggle.Text
             LatAnalysisTypeButton.DefaultLargeImage = LatDynamicToggle.DefaultLargeImage
             LatAnalysisTypeButton.DefaultSmallImage = LatDynamicToggle.DefaultSmallImage
-            Call ExamineAllLinks(parind, Project3D.DesignSections)
+            Call SummaryTableBuilder.ExamineAllLinks(parind, CountryLookup.Project3D.DesignSections)
             Call refreshViews()
             Me.Invalidate()
         Catch ex As Exception
@@ -350,15 +350,15 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub SPLT_LAT_ANALYSIS_TYPE_ButtonClick(sender As Object, e As EventArgs) Handles LatAnalysisTypeButton.ButtonClick
-        Dim parind As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-        Dim st As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+        Dim parind As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+        Dim st As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
         If LatAnalysisTypeButton.Text = LatDefinedToggle.Text Then
 
         ElseIf LatAnalysisTypeButton.Text = LatPushoverToggle.Text Then
             Dim frmeditfire As New FRM_pushoveroptions(parind, st)
             frmeditfire.ShowDialog()
         ElseIf LatAnalysisTypeButton.Text = LatDynamicToggle.Text Then
-            Dim frmeditfire As New FRM_DynamicAnalysisOptions(Project3D.DesignSections(parind), st)
+            Dim frmeditfire As New FRM_DynamicAnalysisOptions(CountryLookup.Project3D.DesignSections(parind), st)
             frmeditfire.ShowDialog()
         End If
     End Sub

@@ -43,10 +43,10 @@ Partial Public Class FRM_Main
         For Each filePath As String In xmlFiles
             OpenAFile(filePath)
             Wait(2000)
-            If Project3D.GeneralInfo.UnitSystem = enumDisplayUnitType.Metric Then
-                If Project3D.CheckPileSectionsForStrengthConsistencyMetric(enumDisplayUnitType.Metric) Then
+            If CountryLookup.Project3D.GeneralInfo.UnitSystem = enumDisplayUnitType.Metric Then
+                If CountryLookup.Project3D.CheckPileSectionsForStrengthConsistencyMetric(enumDisplayUnitType.Metric) Then
                     modlist.Add(filePath)
-                    SaveXMLFileProject(filePath)
+                    SummaryTableBuilder.SaveXMLFileProject(filePath)
                     Wait(2000)
                 End If
             End If
@@ -67,13 +67,13 @@ Partial Public Class FRM_Main
 
     Private Sub BTN_PilePlugging_Click(sender As Object, e As EventArgs) Handles PilePluggingButton.Click
         Try
-            Dim curitem = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-            Dim curx = Project3D.DesignSections(SelectedLoadCase).PileBoringPointIndex
+            Dim curitem = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+            Dim curx = CountryLookup.Project3D.DesignSections(SelectedLoadCase).PileBoringPointIndex
 
             Dim frm As New FRM_PilePlugging(curitem, curx)
             If frm.GetVals = False Then Exit Sub
 
-            ExamineAllLinks(curitem, Project3D.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(curitem, CountryLookup.Project3D.DesignSections)
             refreshViews()
         Catch ex As Exception
 
@@ -100,7 +100,7 @@ Partial Public Class FRM_Main
     Private Sub BTN_ImportSoils_Click(sender As Object, e As EventArgs) Handles ImportSoilsButton.Click
         Dim f1 As New OpenFileDialog
         f1.Filter = "HelixPile XML File|*.xml"
-        If ShowWarnings = True Then
+        If UnitConversions.ShowWarnings = True Then
             f1.Filter = "HelixPile XML Database File|*.xml"
         End If
         If f1.ShowDialog() = Windows.Forms.DialogResult.OK Then
@@ -112,8 +112,8 @@ Partial Public Class FRM_Main
                     If MsgBox(mes, vbYesNo, AppTitle) = MsgBoxResult.No Then UserEng = False
                     Dim UsersBoring As Boolean = True
                     If MsgBox("Import Borings: By Default Boring Data will be imported from selected HelixPile database unless you select other option . Do You want to Import Borings?", vbYesNo, AppTitle) = MsgBoxResult.No Then UsersBoring = False
-                    GetSoilsAndBoringsFromXML(str1, Project3D, UserEng, UsersBoring)
-                    Update_BoringListElegant(BoringBox, Project3D.Borings)
+                    GetSoilsAndBoringsFromXML(str1, CountryLookup.Project3D, UserEng, UsersBoring)
+                    Update_BoringListElegant(BoringBox, CountryLookup.Project3D.Borings)
                     ShowNews = True
                 Catch ex As Exception
 

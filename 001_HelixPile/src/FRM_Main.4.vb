@@ -11,7 +11,7 @@ Partial Public Class FRM_Main
         PileFinModule.PileFinConfiguration.TagCounter = -1
 
         ReDim Preserve googl(0)
-        googl(0) = New DesignSection()
+        googl(0) = New SummaryTableBuilder.DesignSection()
 
 
         Dim TheUnitSystem As Integer = googl(0).ProjectInfo.UnitSystem
@@ -25,13 +25,13 @@ Partial Public Class FRM_Main
 
         ResetProjectInfo(googl(0).ProjectInfo, TheUnitSystem)
         ResetProjectInfo(googl(0).Geometry, TheUnitSystem)
-        Project3D.GeneralInfo = googl(0).Geometry
+        CountryLookup.Project3D.GeneralInfo = googl(0).Geometry
 
 
-        SetNewUnitConversions(MaterialTable)
+        UnitConversions.SetNewUnitConversions(MaterialTable)
 
         googl(0).UseSoilBonds = True
-        SetDefaultGlobal(googl(0).GroundProfile, googl(0).Geometry)
+        UnitConversions.SetDefaultGlobal(googl(0).GroundProfile, googl(0).Geometry)
         googl(0).ProjectInfo = googl(0).Geometry
 
         googl(0).UseRightWall = False
@@ -84,15 +84,15 @@ Partial Public Class FRM_Main
         googl(0).Anchors3.Clear()
 
         SetDefaultMaterials(TheUnitSystem, t2)
-        ResetSoils(t2.GeneralInfo, t2.Sleeves)
+        EarthPressure.ResetSoils(t2.GeneralInfo, t2.Sleeves)
 
         ResetBorings(t2)
         'no boring passing throuhg mian excavation
         t2.Borings(1).X = 87
 
-        SetUpUSrebars(t2.Rebars, t2.GeneralInfo.UnitSystem)
-        SetUpMETRICrebars(t2.Rebars, t2.GeneralInfo.UnitSystem)
-        SetUpDesignCodes()
+        SlabDesign.SetUpUSrebars(t2.Rebars, t2.GeneralInfo.UnitSystem)
+        SlabDesign.SetUpMETRICrebars(t2.Rebars, t2.GeneralInfo.UnitSystem)
+        SlabDesign.SetUpDesignCodes()
         Try
             SoilCodeDefaults.Set_DefaultSoilCodes(SoilCodeDefaults.Columns)
         Catch ex As Exception
@@ -118,16 +118,16 @@ Partial Public Class FRM_Main
         googl(0).StoneColumns.Clear()
         googl(0).SetNumberOfWalls(0)
 
-        SetUpDefaultStages(googl(0).Walls(0).S, googl(0).Nstages, googl(0))
+        SummaryTableBuilder.SetUpDefaultStages(googl(0).Walls(0).S, googl(0).Nstages, googl(0))
 
-        ResetWater(googl(0).Water, googl(0), Project3D.GeneralInfo)
-
-
-        SetDefaultSupports(googl(0).Anchors3, googl(0).Nstages, googl(0))
+        FlowBoundaryHelpers.ResetWater(googl(0).Water, googl(0), CountryLookup.Project3D.GeneralInfo)
 
 
-        SetDefaultSurcharges(googl(0))
-        SetDefaultLineLoads(googl(0))
+        SummaryTableBuilder.SetDefaultSupports(googl(0).Anchors3, googl(0).Nstages, googl(0))
+
+
+        SummaryTableBuilder.SetDefaultSurcharges(googl(0))
+        SummaryTableBuilder.SetDefaultLineLoads(googl(0))
 
         googl(0).BoringIndex = 1
 
@@ -136,7 +136,7 @@ Partial Public Class FRM_Main
 
 
         Try
-            DetermineUnitConvertor(MaterialTable(0), MaterialTable(TheUnitSystem - 1))
+            UnitConversions.DetermineUnitConvertor(MaterialTable(0), MaterialTable(TheUnitSystem - 1))
         Catch ex As Exception
 
         End Try
@@ -144,11 +144,11 @@ Partial Public Class FRM_Main
         ResetProjectInfo(CountryLookup.GeneralInfo(), TheUnitSystem)
         SetDefaultConcreteCodes()
 
-        SetDefault_HelicalAnchors(CountryLookup.HelicalAnchors(), TheUnitSystem)
+        CodeTables.SetDefault_HelicalAnchors(CountryLookup.HelicalAnchors(), TheUnitSystem)
 
         googl(0).Anchors3.Clear()
         googl(0).Anchors3.Add(New CylinderDrawings.PileRenderer)
-        CreateDefaultHelicalPile(googl(0).Anchors3(0).Pile, googl(0))
+        CodeTables.CreateDefaultHelicalPile(googl(0).Anchors3(0).Pile, googl(0))
 
         googl(0).UpdateAllPlatePositions(False)
 
@@ -156,7 +156,7 @@ Partial Public Class FRM_Main
         Dim tryint As Integer = 0
         Try
             If TheUnitSystem >= 3 Then
-                DetermineUnitConvertor(MaterialTable(0), MaterialTable(TheUnitSystem - 1))
+                UnitConversions.DetermineUnitConvertor(MaterialTable(0), MaterialTable(TheUnitSystem - 1))
                 googl(0).ProjectInfo.UnitSystem = TheUnitSystem
                 googl(0).Geometry.UnitSystem = TheUnitSystem
 
@@ -207,7 +207,7 @@ Partial Public Class FRM_Main
 
 
 
-            SetDefaultGlobal(googl(0).GroundProfile, googl(0).Geometry)
+            UnitConversions.SetDefaultGlobal(googl(0).GroundProfile, googl(0).Geometry)
 
             googl(0).GroundProfile.Xmax = googl(0).ProjectInfo.Right
             googl(0).GroundProfile.Xmin = googl(0).ProjectInfo.Left
@@ -217,7 +217,7 @@ Partial Public Class FRM_Main
             googl(0).GroundProfile.ShowRulers = True
             googl(0).GroundProfile.ShowPoints = True
 
-            If TheUnitSystem > 1 Then SetUpDefaultStages(googl(0).Stages, googl(0).Nstages, googl(0))
+            If TheUnitSystem > 1 Then SummaryTableBuilder.SetUpDefaultStages(googl(0).Stages, googl(0).Nstages, googl(0))
         Catch ex As Exception
 
         End Try
@@ -231,14 +231,14 @@ Partial Public Class FRM_Main
 
         ResetProjectInfo(googl(0).Geometry, TheUnitSystem)
         Try
-            OpenDefaultCompany(googl, True)
+            UnitConversions.OpenDefaultCompany(googl, True)
         Catch ex As Exception
 
         End Try
 
         Try
-            SetUpUSrebars(CountryLookup.Project3D.Rebars, CountryLookup.Project3D.GeneralInfo.UnitSystem)
-            SetUpMETRICrebars(CountryLookup.Project3D.Rebars, CountryLookup.Project3D.GeneralInfo.UnitSystem)
+            SlabDesign.SetUpUSrebars(CountryLookup.Project3D.Rebars, CountryLookup.Project3D.GeneralInfo.UnitSystem)
+            SlabDesign.SetUpMETRICrebars(CountryLookup.Project3D.Rebars, CountryLookup.Project3D.GeneralInfo.UnitSystem)
         Catch ex As Exception
 
         End Try
@@ -277,7 +277,7 @@ Partial Public Class FRM_Main
 
 
             Try
-                OpenDefaultCompany(CountryLookup.Project3D.DesignSections, True)
+                UnitConversions.OpenDefaultCompany(CountryLookup.Project3D.DesignSections, True)
             Catch ex As Exception
 
             End Try
@@ -289,7 +289,7 @@ Partial Public Class FRM_Main
             End Try
 
             Try
-                Update_TreeALL(SectionTree, True, -1, True)
+                SummaryTableBuilder.Update_TreeALL(SectionTree, True, -1, True)
             Catch ex As Exception
 
             End Try
@@ -301,7 +301,7 @@ Partial Public Class FRM_Main
         GetStartupPile()
 
 
-        If EnableLogging And ShowWarnings Then
+        If UnitConversions.EnableLogging And UnitConversions.ShowWarnings Then
 
             If SettingsStore.Current.Value = -1 Then
                 CountryLookup.Project3D.DesignSections(0).Anchors3(0).Pile.GeneralType = 1
@@ -324,13 +324,13 @@ Partial Public Class FRM_Main
             Case 1 'OpenProject
 
                 OpenProjectDialog.Filter = "DeepEx Project Files|*.mpx"
-                If ShowWarnings Then OpenProjectDialog.Filter = "DeepEX 项目文件|*.mpx"
+                If UnitConversions.ShowWarnings Then OpenProjectDialog.Filter = "DeepEX 项目文件|*.mpx"
 
                 OpenProjectDialog.ShowDialog()
                 Exit Function
             Case 2 'open ex.
                 Dim blah3 As String = "http://software.example/tutorial/views/tut2.php"
-                If ShowWarnings Then blah3 = "http://software.example/tutorialChinese/views/tut2Chinese.php"
+                If UnitConversions.ShowWarnings Then blah3 = "http://software.example/tutorialChinese/views/tut2Chinese.php"
                 Process.Start(blah3)
                 Exit Function
         End Select
@@ -340,14 +340,14 @@ Partial Public Class FRM_Main
 
     Private Sub GetStartupPile()
         If SettingsStore.Current Is Nothing Then SettingsStore.Current = New SettingsStore.XmlSettings
-        If ShowWarnings Then
+        If UnitConversions.ShowWarnings Then
 
             If SettingsStore.Current.SetFileExists() = False Then
                 Dim blah4 As New FRM_StartPileType(False, 1)
                 If blah4.GetVals Then
 
                     SettingsStore.Current.Value = blah4.StartPTYPE
-                    If EnableLogging = False And SettingsStore.Current.Value = -1 Then
+                    If UnitConversions.EnableLogging = False And SettingsStore.Current.Value = -1 Then
                         SettingsStore.Current.Value = 1
 
                     End If
@@ -376,12 +376,12 @@ Partial Public Class FRM_Main
     End Sub
 
     Private Sub btnSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SettingsButton.Click
-        Dim tempUnit As Integer = StageCount
+        Dim tempUnit As Integer = UnitConversions.StageCount
         Dim Set3 As New FRM_Settings(False)
 
 
         If ShowCopyright = True Then
-            SaveXMLFileProject(MaterialName & "\settings.dlp")
+            SummaryTableBuilder.SaveXMLFileProject(MaterialName & "\settings.dlp")
 
             ShowCopyright = False
         End If
@@ -394,8 +394,8 @@ Partial Public Class FRM_Main
         End Try
         Try
 
-            If tempUnit <> StageCount Then
-                LanguagesComboBox.SelectedIndex = StageCount
+            If tempUnit <> UnitConversions.StageCount Then
+                LanguagesComboBox.SelectedIndex = UnitConversions.StageCount
             End If
         Catch ex As Exception
 

@@ -14,7 +14,7 @@ Partial Public Class FRM_Main
 
         If DS_i >= 0 Then
             Try
-                UpdateNewGUIdesignSection(Project3D.DesignSections(DS_i), Project3D.DesignSections(DS_i).Stages(Project3D.DesignSections(DS_i).CurrentStage))
+                UpdateNewGUIdesignSection(CountryLookup.Project3D.DesignSections(DS_i), CountryLookup.Project3D.DesignSections(DS_i).Stages(CountryLookup.Project3D.DesignSections(DS_i).CurrentStage))
             Catch ex As Exception
 
             End Try
@@ -46,10 +46,10 @@ Partial Public Class FRM_Main
         Dim i As Integer
 
         Try
-            ListView.Columns(1).Text = ListView.Columns(1).Tag & " " & GeneralInfo().Material & "  "
-            ListView.Columns(3).Text = ListView.Columns(3).Tag & " " & GeneralInfo().Material & "  "
-            ListView.Columns(2).Text = ListView.Columns(2).Tag & " " & GeneralInfo().Material & "  "
-            ListView.Columns(15).Text = ListView.Columns(15).Tag & " " & GeneralInfo().Material & "  "
+            ListView.Columns(1).Text = ListView.Columns(1).Tag & " " & CountryLookup.GeneralInfo().Material & "  "
+            ListView.Columns(3).Text = ListView.Columns(3).Tag & " " & CountryLookup.GeneralInfo().Material & "  "
+            ListView.Columns(2).Text = ListView.Columns(2).Tag & " " & CountryLookup.GeneralInfo().Material & "  "
+            ListView.Columns(15).Text = ListView.Columns(15).Tag & " " & CountryLookup.GeneralInfo().Material & "  "
 
         Catch ex As Exception
 
@@ -271,14 +271,14 @@ Partial Public Class FRM_Main
         'update items list:
 
         Try
-            Update_DesignSectionElegantResults(DesignSectionList, Project3D.DesignSections)
+            Update_DesignSectionElegantResults(DesignSectionList, CountryLookup.Project3D.DesignSections)
         Catch ex As Exception
 
         End Try
 
         Try
             If ShowNews Then
-                Call Update_TreeALL(SectionTree, FlagFe, FirstDigit, True)
+                Call SummaryTableBuilder.Update_TreeALL(SectionTree, FlagFe, FirstDigit, True)
                 FirstDigit = 0
                 ShowNews = False
                 FlagFe = False
@@ -289,45 +289,45 @@ Partial Public Class FRM_Main
         End Try
 
         Try
-            NewLevel = Project3D.DesignSections(SelectedLoadCase).CurrentStage
-            UpdateNewGUIdesignSection(Project3D.DesignSections(SelectedLoadCase), Project3D.DesignSections(SelectedLoadCase).Stages(NewLevel))
+            NewLevel = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            UpdateNewGUIdesignSection(CountryLookup.Project3D.DesignSections(SelectedLoadCase), CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages(NewLevel))
         Catch ex As Exception
 
         End Try
 
         Try
-            BO_i = Project3D.DesignSections(SelectedLoadCase).BoringIndex - 1
-            Update_BoringListElegant(BoringBox, Project3D.Borings)
+            BO_i = CountryLookup.Project3D.DesignSections(SelectedLoadCase).BoringIndex - 1
+            Update_BoringListElegant(BoringBox, CountryLookup.Project3D.Borings)
             BoringBox.SelectedIndex = BO_i
         Catch ex As Exception
         End Try
 
         Try
-            BO_i = Project3D.DesignSections(SelectedLoadCase).SPTindex
-            Update_SPTListElegant(DcpComboBox, Project3D.ca)
+            BO_i = CountryLookup.Project3D.DesignSections(SelectedLoadCase).SPTindex
+            Update_SPTListElegant(DcpComboBox, CountryLookup.Project3D.ca)
             DcpComboBox.SelectedIndex = BO_i + 1
         Catch ex As Exception
         End Try
 
         Try
-            BO_i = Project3D.DesignSections(SelectedLoadCase).CPTindex
-            Update_CPTListElegant(CptComboBox, Project3D.bz)
+            BO_i = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CPTindex
+            Update_CPTListElegant(CptComboBox, CountryLookup.Project3D.bz)
             CptComboBox.SelectedIndex = BO_i + 1
         Catch ex As Exception
         End Try
 
         Try
-            BO_i = Project3D.DesignSections(SelectedLoadCase).DCP_Index
-            Update_DCPListElegant(DcpCombo, Project3D.DCP_Records)
+            BO_i = CountryLookup.Project3D.DesignSections(SelectedLoadCase).DCP_Index
+            Update_DCPListElegant(DcpCombo, CountryLookup.Project3D.DCP_Records)
             DcpCombo.SelectedIndex = BO_i + 1
 
         Catch ex As Exception
         End Try
 
         Try
-            BO_i = Project3D.DesignSections(SelectedLoadCase).Stages(Project3D.DesignSections(SelectedLoadCase).CurrentStage).LoadTestIndex
+            BO_i = CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages(CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage).LoadTestIndex
 
-            Update_LoadTestListElegant(LoadTestComboBox, LoadTestRecords)
+            Update_LoadTestListElegant(LoadTestComboBox, CountryLookup.LoadTestRecords)
 
             LoadTestComboBox.SelectedIndex = BO_i + 1
 
@@ -336,14 +336,14 @@ Partial Public Class FRM_Main
 
 
         Try
-            BO_i = Project3D.DesignSections(SelectedLoadCase).Stages(Project3D.DesignSections(SelectedLoadCase).CurrentStage).fz
-            Update_LoadTestListElegant(FilterBox, LoadTestRecordsLat)
+            BO_i = CountryLookup.Project3D.DesignSections(SelectedLoadCase).Stages(CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage).fz
+            Update_LoadTestListElegant(FilterBox, CountryLookup.LoadTestRecordsLat)
             FilterBox.SelectedIndex = BO_i + 1
         Catch ex As Exception
         End Try
 
         Try
-            BO_i = Project3D.DesignSections(SelectedLoadCase).TorqueFactorProfile
+            BO_i = CountryLookup.Project3D.DesignSections(SelectedLoadCase).TorqueFactorProfile
             Update_TorqueProfileListElegant(TorqueFactorBox, TorqueFactorProfiles)
             TorqueFactorBox.SelectedIndex = BO_i + 1
         Catch ex As Exception
@@ -362,36 +362,36 @@ Partial Public Class FRM_Main
     Private Sub HandleProjectInfoChange(ByRef Supress_DesignSectionName As Boolean)
         Dim oldUnitSystem As Integer
 
-        oldUnitSystem = Project3D.DesignSections(0).Geometry.UnitSystem
+        oldUnitSystem = CountryLookup.Project3D.DesignSections(0).Geometry.UnitSystem
 
-        Call CopyProjectInfoLocationData(Project3D.GeneralInfo, Project3D.DesignSections(SelectedLoadCase).Geometry)
-        Call CopyProjectInfoLocationData(Project3D.GeneralInfo, Project3D.DesignSections(SelectedLoadCase).ProjectInfo)
+        Call CopyProjectInfoLocationData(CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Geometry)
+        Call CopyProjectInfoLocationData(CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D.DesignSections(SelectedLoadCase).ProjectInfo)
 
         If Supress_DesignSectionName = True Then
-            Dim FRM_ProjectInfo As New ProjectData(Project3D.DesignSections(SelectedLoadCase).Geometry, SelectedLoadCase)
+            Dim FRM_ProjectInfo As New ProjectData(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Geometry, SelectedLoadCase)
         End If
 
-        If Project3D.DesignSections(SelectedLoadCase).Geometry.Description = "" Then Project3D.DesignSections(SelectedLoadCase).Geometry.Description = "New section"
+        If CountryLookup.Project3D.DesignSections(SelectedLoadCase).Geometry.Description = "" Then CountryLookup.Project3D.DesignSections(SelectedLoadCase).Geometry.Description = "New section"
 
 
-        Project3D.GeneralInfo.Description = Project3D.DesignSections(SelectedLoadCase).Geometry.Description
-        CopyProjectInfoLocationData(Project3D.DesignSections(SelectedLoadCase).Geometry, Project3D.GeneralInfo)
-        CopyProjectInfoLocationData(Project3D.DesignSections(SelectedLoadCase).Geometry, Project3D.DesignSections(SelectedLoadCase).ProjectInfo)
+        CountryLookup.Project3D.GeneralInfo.Description = CountryLookup.Project3D.DesignSections(SelectedLoadCase).Geometry.Description
+        CopyProjectInfoLocationData(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Geometry, CountryLookup.Project3D.GeneralInfo)
+        CopyProjectInfoLocationData(CountryLookup.Project3D.DesignSections(SelectedLoadCase).Geometry, CountryLookup.Project3D.DesignSections(SelectedLoadCase).ProjectInfo)
 
 
         Dim i As Integer
-        For i = 0 To Project3D.DesignSections.GetUpperBound(0)
-            Project3D.DesignSections(i).Geometry.Description = Project3D.DesignSections(SelectedLoadCase).Geometry.Description
-            Project3D.DesignSections(SelectedLoadCase).ProjectInfo.Description = Project3D.DesignSections(SelectedLoadCase).Geometry.Description
+        For i = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
+            CountryLookup.Project3D.DesignSections(i).Geometry.Description = CountryLookup.Project3D.DesignSections(SelectedLoadCase).Geometry.Description
+            CountryLookup.Project3D.DesignSections(SelectedLoadCase).ProjectInfo.Description = CountryLookup.Project3D.DesignSections(SelectedLoadCase).Geometry.Description
         Next i
 
 
         Try
-            If Project3D.DesignSections(SelectedLoadCase).Geometry.UnitSystem <> oldUnitSystem Then
+            If CountryLookup.Project3D.DesignSections(SelectedLoadCase).Geometry.UnitSystem <> oldUnitSystem Then
 
-                Call ModifyUnitsNew(oldUnitSystem - 1, Project3D.DesignSections(SelectedLoadCase).Geometry.UnitSystem - 1, MaterialTable, True, Project3D.DesignSections, True)
+                Call UnitConversions.ModifyUnitsNew(oldUnitSystem - 1, CountryLookup.Project3D.DesignSections(SelectedLoadCase).Geometry.UnitSystem - 1, MaterialTable, True, CountryLookup.Project3D.DesignSections, True)
 
-                Call SetUpAllDefaultRebars(Rebars, Project3D.GeneralInfo, Project3D)
+                Call SlabDesign.SetUpAllDefaultRebars(CountryLookup.Rebars, CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D)
             End If
         Catch ex As Exception
 
@@ -429,11 +429,11 @@ Partial Public Class FRM_Main
     Private Sub BTN_MoveModel_Click(a As Object, b As EventArgs) Handles MoveModelButton.Click
 
         Dim DSi As Integer = SelectedLoadCase
-        DSi = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, DSi)
+        DSi = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, DSi)
 
         Try
 
-            Dim cl = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            Dim cl = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim NewLevel As Integer = cl
 
             Dim LevelForm As New FRM_LEVEL(NewLevel, 3, 0, DSi)
@@ -445,7 +445,7 @@ Partial Public Class FRM_Main
 
 
             Try
-                WallLevelInput.Text = Project3D.DesignSections(DSi).Stages(cl).WaterData.Z
+                WallLevelInput.Text = MOD_3D_Project.Project3D.DesignSections(DSi).Stages(cl).WaterData.Z
             Catch ex As Exception
 
             End Try
@@ -461,12 +461,12 @@ Partial Public Class FRM_Main
     Private Sub ListBoringDS_UserChangeIndex(a As Object, b As EventArgs) Handles BoringBox.SelectedIndexChanged
         If MyTabsAreUpdatingNow = True Then Exit Sub
         Try
-            Dim DS_i As Integer = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-            Dim oldIND As Integer = Project3D.DesignSections(DS_i).BoringIndex
+            Dim DS_i As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, SelectedLoadCase)
+            Dim oldIND As Integer = CountryLookup.Project3D.DesignSections(DS_i).BoringIndex
             Dim newIND As Integer = BoringBox.SelectedIndex + 1
             If oldIND <> newIND Then
-                Project3D.DesignSections(DS_i).BoringIndex = newIND
-                Call ExamineAllLinks(DS_i, Project3D.DesignSections)
+                CountryLookup.Project3D.DesignSections(DS_i).BoringIndex = newIND
+                Call SummaryTableBuilder.ExamineAllLinks(DS_i, CountryLookup.Project3D.DesignSections)
                 refreshViews()
                 Me.Invalidate()
             End If
@@ -479,14 +479,14 @@ Partial Public Class FRM_Main
     Private Sub CBX_SPTS_UserChangeIndex(a As Object, b As EventArgs) Handles DcpComboBox.SelectedIndexChanged
         If MyTabsAreUpdatingNow = True Then Exit Sub
         Try
-            Dim DS_i As Integer = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-            Dim oldIND As Integer = Project3D.DesignSections(DS_i).SPTindex
+            Dim DS_i As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, SelectedLoadCase)
+            Dim oldIND As Integer = CountryLookup.Project3D.DesignSections(DS_i).SPTindex
             Dim newIND As Integer = DcpComboBox.SelectedIndex - 1
             If oldIND <> newIND Then
-                Project3D.DesignSections(DS_i).SPTindex = newIND
+                CountryLookup.Project3D.DesignSections(DS_i).SPTindex = newIND
                 Dim newTXT As String = DcpComboBox.Items(newIND + 1)
                 DcpComboBox.Text = newTXT
-                Call ExamineAllLinks(DS_i, Project3D.DesignSections)
+                Call SummaryTableBuilder.ExamineAllLinks(DS_i, CountryLookup.Project3D.DesignSections)
                 refreshViews()
                 Me.Invalidate()
             End If
@@ -499,31 +499,31 @@ Partial Public Class FRM_Main
     Private Sub CBX_CPTS_UserChangeIndex(a As Object, b As EventArgs) Handles CptComboBox.SelectedIndexChanged
         If MyTabsAreUpdatingNow = True Then Exit Sub
         Try
-            Dim DS_i As Integer = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-            Dim oldIND As Integer = Project3D.DesignSections(DS_i).CPTindex
+            Dim DS_i As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, SelectedLoadCase)
+            Dim oldIND As Integer = CountryLookup.Project3D.DesignSections(DS_i).CPTindex
             Dim newIND As Integer = CptComboBox.SelectedIndex - 1
             If oldIND <> newIND Then
-                Project3D.DesignSections(DS_i).CPTindex = newIND
+                CountryLookup.Project3D.DesignSections(DS_i).CPTindex = newIND
                 Dim newTXT As String = CptComboBox.Items(newIND + 1)
                 CptComboBox.Text = newTXT
 
                 If newIND >= 0 Then
-                    Dim NewBotELEV As Double = Project3D.Borings(Project3D.DesignSections(DS_i).BoringIndex).EL(1) - Project3D.bz(newIND).Test_Depth
-                    If NewBotELEV < Project3D.DesignSections(DS_i).ProjectInfo.Bottom Then
+                    Dim NewBotELEV As Double = CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(DS_i).BoringIndex).EL(1) - CountryLookup.Project3D.bz(newIND).Test_Depth
+                    If NewBotELEV < CountryLookup.Project3D.DesignSections(DS_i).ProjectInfo.Bottom Then
                         Dim AutoBuffer As Double = ToMétric(8)
-                        If GeneralInfo().UnitSystem > 1 Then
+                        If CountryLookup.GeneralInfo().UnitSystem > 1 Then
                             AutoBuffer = ToMétric(2)
                         End If
-                        Project3D.DesignSections(DS_i).ProjectInfo.Bottom = Round(NewBotELEV - AutoBuffer, 0)
-                        Project3D.DesignSections(DS_i).ProjectInfo.Top += AutoBuffer
+                        CountryLookup.Project3D.DesignSections(DS_i).ProjectInfo.Bottom = Round(NewBotELEV - AutoBuffer, 0)
+                        CountryLookup.Project3D.DesignSections(DS_i).ProjectInfo.Top += AutoBuffer
 
-                        Project3D.DesignSections(DS_i).Geometry.Bottom = Project3D.DesignSections(DS_i).ProjectInfo.Bottom
-                        Project3D.DesignSections(DS_i).Geometry.Top = Project3D.DesignSections(DS_i).ProjectInfo.Top
+                        CountryLookup.Project3D.DesignSections(DS_i).Geometry.Bottom = CountryLookup.Project3D.DesignSections(DS_i).ProjectInfo.Bottom
+                        CountryLookup.Project3D.DesignSections(DS_i).Geometry.Top = CountryLookup.Project3D.DesignSections(DS_i).ProjectInfo.Top
 
                     End If
                 End If
 
-                Call ExamineAllLinks(DS_i, Project3D.DesignSections)
+                Call SummaryTableBuilder.ExamineAllLinks(DS_i, CountryLookup.Project3D.DesignSections)
                 refreshViews()
                 Me.Invalidate()
             End If
@@ -535,24 +535,24 @@ Partial Public Class FRM_Main
     Private Sub CBX_CPT_SideMETHOD_UserChangeIndex(a As Object, b As EventArgs) Handles CptSideMethodComboBox.SelectedIndexChanged
         If MyTabsAreUpdatingNow = True Then Exit Sub
         Try
-            Dim DS_i As Integer = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim DS_i As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, SelectedLoadCase)
 
             Dim OldMethod As Integer
             Dim NewMethod As Integer
-            Dim StageStart As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            Dim StageStart As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
             Dim StageLastX As Integer = StageStart
-            OldMethod = Project3D.DesignSections(DS_i).Stages(StageStart).GeneralInfo.CPT_fsSideMethod
+            OldMethod = CountryLookup.Project3D.DesignSections(DS_i).Stages(StageStart).GeneralInfo.CPT_fsSideMethod
             NewMethod = CptSideMethodComboBox.SelectedIndex
 
             If OldMethod <> NewMethod Then
 
-                If ApplyToAllStages(Project3D.DesignSections(DS_i)) Then
+                If ApplyToAllStages(CountryLookup.Project3D.DesignSections(DS_i)) Then
                     StageStart = 0
-                    StageLastX = Project3D.DesignSections(DS_i).Stages.Count - 1
+                    StageLastX = CountryLookup.Project3D.DesignSections(DS_i).Stages.Count - 1
                 End If
 
                 For StageIND As Integer = StageStart To StageLastX
-                    Project3D.DesignSections(DS_i).Stages(StageIND).GeneralInfo.CPT_fsSideMethod = NewMethod
+                    CountryLookup.Project3D.DesignSections(DS_i).Stages(StageIND).GeneralInfo.CPT_fsSideMethod = NewMethod
                 Next
 
                 'This is dumb, Im sure there is a prettier way but it works.
@@ -562,7 +562,7 @@ Partial Public Class FRM_Main
             End If
 
 
-            Call ExamineAllLinks(DS_i, Project3D.DesignSections)
+            Call SummaryTableBuilder.ExamineAllLinks(DS_i, CountryLookup.Project3D.DesignSections)
             refreshViews()
 
         Catch ex As Exception

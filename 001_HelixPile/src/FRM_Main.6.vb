@@ -10,7 +10,7 @@ Partial Public Class FRM_Main
         If MyTabsAreUpdatingNow Then Exit Sub
         Try
 
-            Dim ZI As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim ZI As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
 
             Dim X As Integer
             Dim Y As Integer
@@ -18,11 +18,11 @@ Partial Public Class FRM_Main
             'Validate the text before assigning any values.
             Dim ValueBefore As Integer
 
-            X = Project3D.DesignSections(SelectedLoadCase).DS_myStageIDX
+            X = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).DS_myStageIDX
 
             Y = X
 
-            ValueBefore = Project3D.DesignSections(ZI).Stages(X).Methods.CPT_TipMethod
+            ValueBefore = MOD_3D_Project.Project3D.DesignSections(ZI).Stages(X).Methods.CPT_TipMethod
 
 
             Dim ValueAs_Integer As Integer = TipMethodComboBox.SelectedIndex
@@ -31,9 +31,9 @@ Partial Public Class FRM_Main
 
             If ValueAs_Integer <> ValueBefore Then
 
-                If ApplyToAllStages(Project3D.DesignSections(ZI)) Then
+                If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ZI)) Then
                     X = 0
-                    Y = Project3D.DesignSections(ZI).Stages.Count - 1
+                    Y = MOD_3D_Project.Project3D.DesignSections(ZI).Stages.Count - 1
                 End If
 
                 Dim ZSval As String
@@ -41,13 +41,13 @@ Partial Public Class FRM_Main
 
                 For i As Integer = X To Y Step 1
 
-                    Project3D.DesignSections(ZI).Stages(i).Methods.CPT_TipMethod = ValueAs_Integer
+                    MOD_3D_Project.Project3D.DesignSections(ZI).Stages(i).Methods.CPT_TipMethod = ValueAs_Integer
                 Next
                 ZSval = TipMethodComboBox.Items(ValueAs_Integer)
                 TipMethodComboBox.Text = ZSval
             End If
 
-            ExamineAllLinks(ZI, Project3D.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(ZI, MOD_3D_Project.Project3D.DesignSections)
             refreshViews()
 
 
@@ -62,7 +62,7 @@ Partial Public Class FRM_Main
 
         Try
 
-            Dim ZI As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim ZI As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
 
 
             Dim X As Integer
@@ -71,26 +71,26 @@ Partial Public Class FRM_Main
             'Validate the text before assigning any values.
             Dim ValueBefore As Double
 
-            X = Project3D.DesignSections(SelectedLoadCase).DS_myStageIDX
+            X = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).DS_myStageIDX
             Y = X
-            ValueBefore = Project3D.DesignSections(ZI).Stages(X).Methods.CPT_fs_PercentToUpper
+            ValueBefore = MOD_3D_Project.Project3D.DesignSections(ZI).Stages(X).Methods.CPT_fs_PercentToUpper
 
             Dim ValueAs_Double As Double = CType(PercentBox.Text, Double)
 
             If ValueAs_Double <> ValueBefore Then
 
-                If ApplyToAllStages(Project3D.DesignSections(ZI)) Then
+                If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ZI)) Then
                     X = 0
-                    Y = Project3D.DesignSections(ZI).Stages.Count - 1
+                    Y = MOD_3D_Project.Project3D.DesignSections(ZI).Stages.Count - 1
                 End If
 
                 For i As Integer = X To Y Step 1
-                    Project3D.DesignSections(ZI).Stages(i).Methods.CPT_fs_PercentToUpper = ValueAs_Double
+                    MOD_3D_Project.Project3D.DesignSections(ZI).Stages(i).Methods.CPT_fs_PercentToUpper = ValueAs_Double
                 Next
 
             End If
 
-            ExamineAllLinks(ZI, Project3D.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(ZI, MOD_3D_Project.Project3D.DesignSections)
             refreshViews()
 
         Catch ex As Exception
@@ -112,7 +112,7 @@ Partial Public Class FRM_Main
 
         Try
 
-            Dim ZI As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim ZI As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
 
 
             Dim X As Integer
@@ -121,11 +121,11 @@ Partial Public Class FRM_Main
             'Validate the text before assigning any values.
             Dim ValueBefore As Boolean
 
-            X = Project3D.DesignSections(SelectedLoadCase).DS_myStageIDX
+            X = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).DS_myStageIDX
 
             Y = X
 
-            ValueBefore = Project3D.DesignSections(ZI).Stages(X).Methods.CPT_EstTipProperties
+            ValueBefore = MOD_3D_Project.Project3D.DesignSections(ZI).Stages(X).Methods.CPT_EstTipProperties
             Dim ValueAs_Boolean As Boolean = EstTipPropToggle.Pressed
 
             If ValueAs_Boolean <> ValueBefore Then
@@ -144,18 +144,18 @@ Partial Public Class FRM_Main
                     End If
                 End If
 
-                If ApplyToAllStages(Project3D.DesignSections(ZI)) Then
+                If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ZI)) Then
                     X = 0
-                    Y = Project3D.DesignSections(ZI).Stages.Count - 1
+                    Y = MOD_3D_Project.Project3D.DesignSections(ZI).Stages.Count - 1
                 End If
 
                 For i As Integer = X To Y Step 1
-                    Project3D.DesignSections(ZI).Stages(i).Methods.CPT_EstTipProperties = ValueAs_Boolean
+                    MOD_3D_Project.Project3D.DesignSections(ZI).Stages(i).Methods.CPT_EstTipProperties = ValueAs_Boolean
                 Next
 
             End If
 
-            ExamineAllLinks(ZI, Project3D.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(ZI, MOD_3D_Project.Project3D.DesignSections)
             refreshViews()
 
         Catch ex As Exception
@@ -168,7 +168,7 @@ Partial Public Class FRM_Main
 
         Try
 
-            Dim ZI As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim ZI As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
 
 
             Dim X As Integer
@@ -177,28 +177,28 @@ Partial Public Class FRM_Main
             'Validate the text before assigning any values.
             Dim ValueBefore As Boolean
 
-            X = Project3D.DesignSections(SelectedLoadCase).DS_myStageIDX
+            X = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).DS_myStageIDX
 
             Y = X
 
-            ValueBefore = Project3D.DesignSections(ZI).Stages(X).Methods.IgnoreCPTsoilStrengths
+            ValueBefore = MOD_3D_Project.Project3D.DesignSections(ZI).Stages(X).Methods.IgnoreCPTsoilStrengths
 
             Dim ValueAs_Boolean As Boolean = IgnoreSamplePointsToggle.Pressed
 
             If ValueAs_Boolean <> ValueBefore Then
 
-                If ApplyToAllStages(Project3D.DesignSections(ZI)) Then
+                If ApplyToAllStages(CountryLookup.Project3D.DesignSections(ZI)) Then
                     X = 0
-                    Y = Project3D.DesignSections(ZI).Stages.Count - 1
+                    Y = MOD_3D_Project.Project3D.DesignSections(ZI).Stages.Count - 1
                 End If
 
                 For i As Integer = X To Y Step 1
-                    Project3D.DesignSections(ZI).Stages(i).Methods.IgnoreCPTsoilStrengths = ValueAs_Boolean
+                    MOD_3D_Project.Project3D.DesignSections(ZI).Stages(i).Methods.IgnoreCPTsoilStrengths = ValueAs_Boolean
                 Next
 
             End If
 
-            ExamineAllLinks(ZI, Project3D.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(ZI, MOD_3D_Project.Project3D.DesignSections)
             refreshViews()
 
         Catch ex As Exception
@@ -213,7 +213,7 @@ Partial Public Class FRM_Main
     Private Sub BTN_Helical_Click(a As Object, b As EventArgs) Handles HelicalButton.Click
 
         If New FRM_Helical(0, SelectedLoadCase).GetValues Then
-            Call ResetCalculatedDesignSection(Project3D.DesignSections)
+            Call ResetCalculatedDesignSection(MOD_3D_Project.Project3D.DesignSections)
         End If
 
         FirstDigit = eForm.FRM_Helical
@@ -261,7 +261,7 @@ Partial Public Class FRM_Main
 
     Public Function SkipAnalysisDueToConsistencyChecks() As Boolean
         Dim conStr As New List(Of String)
-        conStr = PileAnalysisModule4.PileAnalyzer.ConsistencyChecks(Project3D.GROUPS)
+        conStr = PileAnalysisModule4.PileAnalyzer.ConsistencyChecks(MOD_3D_Project.Project3D.GROUPS)
 
         If conStr.Count > 0 Then
             Dim Button As Integer = 0

@@ -252,7 +252,7 @@ Partial Public Class FRM_Main
 
         Catch ex As Exception
         End Try
-        ExamineAllLinks(DSindex, CountryLookup.Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(DSindex, CountryLookup.Project3D.DesignSections)
 
         refreshViews()
         Invalidate()
@@ -268,7 +268,7 @@ Partial Public Class FRM_Main
             End If
         Catch ex As Exception
         End Try
-        ExamineAllLinks(MYSECTION, CountryLookup.Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(MYSECTION, CountryLookup.Project3D.DesignSections)
         refreshViews()
         Invalidate()
     End Sub
@@ -321,8 +321,8 @@ Partial Public Class FRM_Main
                     sr2 = CountryLookup.Project3D.DesignSections(mySect).GetNumberOfStages()
                     sr3 = CountryLookup.Project3D.DesignSections(CountryLookup.Project3D.DesignSections.GetUpperBound(0)).Water()
                     sr4 = CountryLookup.Project3D.DesignSections(mySect).Water()
-                    CopyWater(sr3, sr4, True, True)
-                    CopyWaterStageStatus(CountryLookup.Project3D.DesignSections(0), CountryLookup.Project3D.DesignSections(mySect))
+                    FlowBoundaryHelpers.CopyWater(sr3, sr4, True, True)
+                    FlowBoundaryHelpers.CopyWaterStageStatus(CountryLookup.Project3D.DesignSections(0), CountryLookup.Project3D.DesignSections(mySect))
 
                 End If
             End If
@@ -330,7 +330,7 @@ Partial Public Class FRM_Main
             If New WaterData(False, 0, mySect, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage, "Water Conditions").GetValues Then
                 UnitConversions.ShowNews = True
                 UnitConversions.FirstDigit = 0
-                Update_GenTreeStageAssumptions(mySect, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage, CountryLookup.Project3D.DesignSections, SectionTree)
+                SummaryTableBuilder.Update_GenTreeStageAssumptions(mySect, CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).CurrentStage, CountryLookup.Project3D.DesignSections, SectionTree)
             Else
                 GoTo RefreshAll
             End If
@@ -354,7 +354,7 @@ RefreshAll:
     Private Sub SPL_CodeOptions_ButtonClick(sender As Object, e As System.EventArgs) Handles CodeOptionsSplitButton.ButtonClick
         Dim CV As New FRM_CodeOptions(UnitConversions.SelectedLoadCase)
         If CV.GetValues Then
-            ResetALLDesignSections(CountryLookup.DesignSections)
+            SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections)
             refreshViews()
         End If
     End Sub
@@ -374,7 +374,7 @@ RefreshAll:
             Next
         Catch ex As Exception
         End Try
-        ExamineAllLinks(MySection, CountryLookup.Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(MySection, CountryLookup.Project3D.DesignSections)
         refreshViews()
         Invalidate()
     End Sub

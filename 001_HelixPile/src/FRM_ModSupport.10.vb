@@ -50,13 +50,13 @@ Partial Public Class FRM_ModSupport
                 Case 0
                     'tieback or helical pile
                     If CodeTables.IsPileCheckEnabled = CBool(NumericConstants.GetInt(1)) Or Me.IsHelicalCheckBox.Checked = CBool(NumericConstants.GetInt(1)) Then
-                        CurrentIndex = Math.Min(CurrentIndex, Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1)))
+                        CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1)))
                         Dim pl As New FRM_Tiebacks(_pageCount, _sectionIndex, CurrentIndex)
                         IndexComboBox.Items.Clear()
-                        For i = NumericConstants.GetInt(1) To Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1))
-                            Me.IndexComboBox.Items.Add(Project3D.Tiebacks(i).Name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1))
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Tiebacks(i).Name)
                         Next i
-                        If CurrentIndex <= Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1)) Then
+                        If CurrentIndex <= CountryLookup.Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1)) Then
                             _modeIndex = CurrentIndex
                             IndexComboBox.SelectedIndex = _modeIndex
                         Else
@@ -64,13 +64,13 @@ Partial Public Class FRM_ModSupport
                             IndexComboBox.SelectedIndex = NumericConstants.GetInt(1)
                         End If
                     Else
-                        CurrentIndex = Math.Min(CurrentIndex, Project3D.HelicalSections.GetUpperBound(NumericConstants.GetInt(1)))
+                        CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.HelicalSections.GetUpperBound(NumericConstants.GetInt(1)))
                         Dim ps As New FRM_Helical(CurrentIndex, _sectionIndex)
                         IndexComboBox.Items.Clear()
-                        For i = NumericConstants.GetInt(1) To Project3D.HelicalSections.GetUpperBound(NumericConstants.GetInt(1))
-                            Me.IndexComboBox.Items.Add(Project3D.HelicalSections(i).Name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.HelicalSections.GetUpperBound(NumericConstants.GetInt(1))
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.HelicalSections(i).Name)
                         Next i
-                        If CurrentIndex <= Project3D.HelicalSections.GetUpperBound(NumericConstants.GetInt(1)) Then
+                        If CurrentIndex <= CountryLookup.Project3D.HelicalSections.GetUpperBound(NumericConstants.GetInt(1)) Then
                             _modeIndex = CurrentIndex
                             IndexComboBox.SelectedIndex = _modeIndex
                         Else
@@ -82,13 +82,13 @@ Partial Public Class FRM_ModSupport
                 Case 1, 2
                     Select Case SectionTypeCombo.SelectedIndex
                         Case 0  ' W or I profile 
-                            CurrentIndex = Math.Min(CurrentIndex, Project3D.IsectDataV.Count - NumericConstants.GetInt(0))
+                            CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.IsectDataV.Count - NumericConstants.GetInt(0))
 
                             IndexComboBox.Items.Clear()
-                            For i = NumericConstants.GetInt(1) To Project3D.IsectDataV.Count - NumericConstants.GetInt(0)
-                                Me.IndexComboBox.Items.Add(Project3D.IsectDataV.Item(i).name)
+                            For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.IsectDataV.Count - NumericConstants.GetInt(0)
+                                Me.IndexComboBox.Items.Add(CountryLookup.Project3D.IsectDataV.Item(i).name)
                             Next i
-                            If CurrentIndex <= Project3D.IsectDataV.Count - NumericConstants.GetInt(0) Then
+                            If CurrentIndex <= CountryLookup.Project3D.IsectDataV.Count - NumericConstants.GetInt(0) Then
                                 _modeIndex = CurrentIndex
                                 IndexComboBox.SelectedIndex = _modeIndex
                             Else
@@ -98,12 +98,12 @@ Partial Public Class FRM_ModSupport
 
                         Case 1  ' Channel Profile 
 
-                            CurrentIndex = Math.Min(CurrentIndex, Project3D.ChanelProfiles.Count - NumericConstants.GetInt(0))
+                            CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.ChanelProfiles.Count - NumericConstants.GetInt(0))
                             Me.IndexComboBox.Items.Clear()
-                            For i = NumericConstants.GetInt(1) To Project3D.ChanelProfiles.Count - NumericConstants.GetInt(0)
-                                Me.IndexComboBox.Items.Add(Project3D.ChanelProfiles.Item(i).Name)
+                            For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.ChanelProfiles.Count - NumericConstants.GetInt(0)
+                                Me.IndexComboBox.Items.Add(CountryLookup.Project3D.ChanelProfiles.Item(i).Name)
                             Next i
-                            If CurrentIndex <= Project3D.ChanelProfiles.Count - NumericConstants.GetInt(0) Then
+                            If CurrentIndex <= CountryLookup.Project3D.ChanelProfiles.Count - NumericConstants.GetInt(0) Then
                                 _modeIndex = CurrentIndex
                                 IndexComboBox.SelectedIndex = _modeIndex
                             Else
@@ -114,12 +114,12 @@ Partial Public Class FRM_ModSupport
 
                         Case 2  ' Tubulares    
 
-                            CurrentIndex = Math.Min(CurrentIndex, Project3D.Utubes.Count - NumericConstants.GetInt(0))
+                            CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.Utubes.Count - NumericConstants.GetInt(0))
                             IndexComboBox.Items.Clear()
-                            For i = NumericConstants.GetInt(1) To Project3D.Utubes.Count - NumericConstants.GetInt(0)
-                                Me.IndexComboBox.Items.Add(Project3D.Utubes.Item(i).Name)
+                            For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Utubes.Count - NumericConstants.GetInt(0)
+                                Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Utubes.Item(i).Name)
                             Next i
-                            If CurrentIndex <= Project3D.Utubes.Count - NumericConstants.GetInt(0) Then
+                            If CurrentIndex <= CountryLookup.Project3D.Utubes.Count - NumericConstants.GetInt(0) Then
                                 _modeIndex = CurrentIndex
                                 IndexComboBox.SelectedIndex = _modeIndex
                             Else
@@ -131,12 +131,12 @@ Partial Public Class FRM_ModSupport
 
                 Case 3
                     'slab
-                    CurrentIndex = Math.Min(CurrentIndex, Project3D.Slabs.GetUpperBound(NumericConstants.GetInt(1)))
+                    CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.Slabs.GetUpperBound(NumericConstants.GetInt(1)))
                     IndexComboBox.Items.Clear()
-                    For i = NumericConstants.GetInt(1) To Project3D.Slabs.GetUpperBound(NumericConstants.GetInt(1))
-                        Me.IndexComboBox.Items.Add(Project3D.Slabs(i).Name)
+                    For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Slabs.GetUpperBound(NumericConstants.GetInt(1))
+                        Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Slabs(i).Name)
                     Next i
-                    If CurrentIndex <= Project3D.Slabs.GetUpperBound(NumericConstants.GetInt(1)) Then
+                    If CurrentIndex <= CountryLookup.Project3D.Slabs.GetUpperBound(NumericConstants.GetInt(1)) Then
                         _modeIndex = CurrentIndex
                         IndexComboBox.SelectedIndex = _modeIndex
                     Else
@@ -164,13 +164,13 @@ Partial Public Class FRM_ModSupport
                     End If
 
                 Case 7 'concrete
-                    CurrentIndex = Math.Min(CurrentIndex, Project3D.NonHelicalSections.Count - NumericConstants.GetInt(0))
+                    CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.NonHelicalSections.Count - NumericConstants.GetInt(0))
                     Dim l As New FRM_ConcreteSectionsNew(NumericConstants.GetInt(0), CurrentIndex)
                     IndexComboBox.Items.Clear()
-                    For i = NumericConstants.GetInt(1) To Project3D.NonHelicalSections.Count - NumericConstants.GetInt(0)
-                        Me.IndexComboBox.Items.Add(Project3D.NonHelicalSections.Item(i).ReturnToParentName())
+                    For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.NonHelicalSections.Count - NumericConstants.GetInt(0)
+                        Me.IndexComboBox.Items.Add(CountryLookup.Project3D.NonHelicalSections.Item(i).ReturnToParentName())
                     Next i
-                    If CurrentIndex <= Project3D.NonHelicalSections.Count - NumericConstants.GetInt(0) Then
+                    If CurrentIndex <= CountryLookup.Project3D.NonHelicalSections.Count - NumericConstants.GetInt(0) Then
                         _modeIndex = CurrentIndex
                         IndexComboBox.SelectedIndex = _modeIndex
                     Else
@@ -179,15 +179,15 @@ Partial Public Class FRM_ModSupport
                     End If
 
                 Case 8 'masonry
-                    CurrentIndex = Math.Min(CurrentIndex, Project3D.MasonrySectionList.Count - NumericConstants.GetInt(0))
+                    CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.MasonrySectionList.Count - NumericConstants.GetInt(0))
                     Dim masonrySection As Object
                     If masonrySection.UseFEM Then
 
                         IndexComboBox.Items.Clear()
-                        For i = NumericConstants.GetInt(1) To Project3D.MasonrySectionList.Count - NumericConstants.GetInt(0)
-                            Me.IndexComboBox.Items.Add(Project3D.MasonrySectionList.Item(i).Name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.MasonrySectionList.Count - NumericConstants.GetInt(0)
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.MasonrySectionList.Item(i).Name)
                         Next i
-                        If CurrentIndex <= Project3D.MasonrySectionList.Count - NumericConstants.GetInt(0) Then
+                        If CurrentIndex <= CountryLookup.Project3D.MasonrySectionList.Count - NumericConstants.GetInt(0) Then
                             _modeIndex = CurrentIndex
                             IndexComboBox.SelectedIndex = _modeIndex
                         Else
@@ -197,15 +197,15 @@ Partial Public Class FRM_ModSupport
                     End If
 
                 Case 9 'timber
-                    CurrentIndex = Math.Min(CurrentIndex, Project3D.TimberSectionList.Count - NumericConstants.GetInt(0))
+                    CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.TimberSectionList.Count - NumericConstants.GetInt(0))
                     Dim timberSection As Object
                     If timberSection.UseFEM Then
 
                         IndexComboBox.Items.Clear()
-                        For i = NumericConstants.GetInt(1) To Project3D.TimberSectionList.Count - NumericConstants.GetInt(0)
-                            Me.IndexComboBox.Items.Add(Project3D.TimberSectionList.Item(i).Name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.TimberSectionList.Count - NumericConstants.GetInt(0)
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.TimberSectionList.Item(i).Name)
                         Next i
-                        If CurrentIndex <= Project3D.TimberSectionList.Count - NumericConstants.GetInt(0) Then
+                        If CurrentIndex <= CountryLookup.Project3D.TimberSectionList.Count - NumericConstants.GetInt(0) Then
                             _modeIndex = CurrentIndex
                             IndexComboBox.SelectedIndex = _modeIndex
                         Else
@@ -216,15 +216,15 @@ Partial Public Class FRM_ModSupport
 
                 Case 10 'geotextile
 
-                    CurrentIndex = Math.Min(CurrentIndex, Project3D.GeoTextiles.Count - NumericConstants.GetInt(0))
+                    CurrentIndex = Math.Min(CurrentIndex, CountryLookup.Project3D.GeoTextiles.Count - NumericConstants.GetInt(0))
 
                     Dim l As New FRM_Geotextiles(NumericConstants.GetInt(1), AppState.ActiveWallIndex, CurrentIndex)
                     If l.GetValues Then
                         IndexComboBox.Items.Clear()
-                        For i = NumericConstants.GetInt(1) To Project3D.GeoTextiles.Count - NumericConstants.GetInt(0)
-                            Me.IndexComboBox.Items.Add(Project3D.GeoTextiles.Item(i).Name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.GeoTextiles.Count - NumericConstants.GetInt(0)
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.GeoTextiles.Item(i).Name)
                         Next i
-                        If CurrentIndex <= Project3D.GeoTextiles.Count - NumericConstants.GetInt(0) Then
+                        If CurrentIndex <= CountryLookup.Project3D.GeoTextiles.Count - NumericConstants.GetInt(0) Then
                             _modeIndex = CurrentIndex
                             IndexComboBox.SelectedIndex = _modeIndex
                         Else
@@ -243,7 +243,7 @@ Partial Public Class FRM_ModSupport
     End Sub
 
     Private Sub CBX_MatType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles MatTypeComboBox.SelectedValueChanged
-        MaterialRoutines.UpdateMaterialListFrom4Types(Me.ElplMatIndexComboBox, Me.MatTypeComboBox.SelectedIndex, Project3D.Steel, Project3D.Concrete, Project3D.RebarSteel, Project3D.Timber)
+        MaterialRoutines.UpdateMaterialListFrom4Types(Me.ElplMatIndexComboBox, Me.MatTypeComboBox.SelectedIndex, CountryLookup.Project3D.Steel, CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.Timber)
         ElplMatIndexComboBox.SelectedIndex = NumericConstants.GetInt(1)
     End Sub
 
@@ -282,14 +282,14 @@ Partial Public Class FRM_ModSupport
     End Sub
 
     Private Sub UpdateStatusParatie()
-        If Project3D.DesignSections(_sectionIndex).UseSprings Then
+        If CountryLookup.Project3D.DesignSections(_sectionIndex).UseSprings Then
 
             Dim SupType As Integer = Me.ModeSelector.SelectedIndex
             Dim SupIndex As Integer = Me.IndexComboBox.SelectedIndex
             Dim SupSt As String = "?"
             Try
-                If Project3D.DesignSections(_sectionIndex).UseSprings Then
-                    SupSt = SoilReinforcement.GetSupportBehaviorString(SupType, SupIndex, _currentSettings.WallIndex, _currentSettings.WallIndexEnd, Me.NonLinearCheckBox.Checked, Project3D.Tiebacks, Project3D.IsectDataV)
+                If CountryLookup.Project3D.DesignSections(_sectionIndex).UseSprings Then
+                    SupSt = SoilReinforcement.GetSupportBehaviorString(SupType, SupIndex, _currentSettings.WallIndex, _currentSettings.WallIndexEnd, Me.NonLinearCheckBox.Checked, CountryLookup.Project3D.Tiebacks, CountryLookup.Project3D.IsectDataV)
 
                     Me.DetailLabel06.Text = Me.DetailLabel06.Tag & SupSt
 
@@ -383,11 +383,11 @@ Partial Public Class FRM_ModSupport
 
 
                 SummaryTableBuilder.DetermineSlabSupportCombinations(Me._currentSettings, Me._pageCount, SupportLeft, SupportRight, SupportCentre, SupportLeftSpan, SupportRightSpan, SupportCentreSpan, Loading,
-                                                    VerticalSpacing, Project3D.DesignSections(AppState.ActiveWallIndex).UseFE())
+                                                    VerticalSpacing, CountryLookup.Project3D.DesignSections(AppState.ActiveWallIndex).UseFE())
 
-                ModGrid.Columns(NumericConstants.GetInt(1)).HeaderText &= " [ " & Project3D.GeneralInfo.Unit_Force & " ]"
-                ModGrid.Columns(NumericConstants.GetInt(0)).HeaderText &= " [ " & Project3D.GeneralInfo.Unit_Length & " ]"
-                ModGrid.Columns(NumericConstants.GetInt(3)).HeaderText &= " [ " & Project3D.GeneralInfo.Unit_Force & " ]"
+                ModGrid.Columns(NumericConstants.GetInt(1)).HeaderText &= " [ " & MOD_3D_Project.Project3D.GeneralInfo.Unit_Force & " ]"
+                ModGrid.Columns(NumericConstants.GetInt(0)).HeaderText &= " [ " & MOD_3D_Project.Project3D.GeneralInfo.Unit_Length & " ]"
+                ModGrid.Columns(NumericConstants.GetInt(3)).HeaderText &= " [ " & MOD_3D_Project.Project3D.GeneralInfo.Unit_Force & " ]"
 
                 Dim SlabSection As New StressCheckHelpers.SlabStressChecker
                 Dim uSlab As Integer = SupportLeft.GetUpperBound(NumericConstants.GetInt(1))
@@ -396,12 +396,12 @@ Partial Public Class FRM_ModSupport
                 Dim MCurveSlab(uSlab) As Double
                 Dim VCurveSlab(uSlab) As Double
 
-                SlabSection.UltimateMoments_STRChecksStageMultiplePoints(Project3D.Slabs(_currentSettings.Index), CBool(NumericConstants.GetInt(0)), SupportLeft, SupportLeftSpan, NCurveSlab, MCurveSlab, VCurveSlab)
+                SlabSection.UltimateMoments_STRChecksStageMultiplePoints(CountryLookup.Project3D.Slabs(_currentSettings.Index), CBool(NumericConstants.GetInt(0)), SupportLeft, SupportLeftSpan, NCurveSlab, MCurveSlab, VCurveSlab)
 
                 For i = 0 To SupportLeft.GetUpperBound(NumericConstants.GetInt(1))
-                    GridRowText(NumericConstants.GetInt(1)) = CStr(Math.Round(SupportLeft(i), Project3D.GeneralInfo.RoundingDigits))
-                    GridRowText(NumericConstants.GetInt(0)) = CStr(Math.Round(SupportLeftSpan(i), Project3D.GeneralInfo.LengthRoundingDigits))
-                    GridRowText(NumericConstants.GetInt(3)) = CStr(Math.Round(SupportRight(i), Project3D.GeneralInfo.RoundingDigits))
+                    GridRowText(NumericConstants.GetInt(1)) = CStr(Math.Round(SupportLeft(i), MOD_3D_Project.Project3D.GeneralInfo.RoundingDigits))
+                    GridRowText(NumericConstants.GetInt(0)) = CStr(Math.Round(SupportLeftSpan(i), MOD_3D_Project.Project3D.GeneralInfo.LengthRoundingDigits))
+                    GridRowText(NumericConstants.GetInt(3)) = CStr(Math.Round(SupportRight(i), MOD_3D_Project.Project3D.GeneralInfo.RoundingDigits))
 
                     GridRowText(NumericConstants.GetInt(2)) = CStr(Math.Round(VCurveSlab(i), NumericConstants.GetInt(2)))
 
@@ -445,14 +445,14 @@ Partial Public Class FRM_ModSupport
             If Me.ModeSelector.SelectedIndex = 0 Then
                 IndexComboBox.Items.Clear()
                 If (Me.IsHelicalCheckBox.Checked = True And CodeTables.IsPileCheckEnabled) Then
-                    For i = NumericConstants.GetInt(1) To Project3D.HelicalSections.GetUpperBound(NumericConstants.GetInt(1))
-                        Me.IndexComboBox.Items.Add(Project3D.HelicalSections(i).Name)
+                    For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.HelicalSections.GetUpperBound(NumericConstants.GetInt(1))
+                        Me.IndexComboBox.Items.Add(CountryLookup.Project3D.HelicalSections(i).Name)
                     Next i
                     IndexComboBox.SelectedIndex = NumericConstants.GetInt(1)
 
                 Else
-                    For i = NumericConstants.GetInt(1) To Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1))
-                        Me.IndexComboBox.Items.Add(Project3D.Tiebacks(i).Name)
+                    For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1))
+                        Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Tiebacks(i).Name)
                     Next i
                 End If
             End If
@@ -468,21 +468,21 @@ Partial Public Class FRM_ModSupport
                 IndexComboBox.Items.Clear()
                 Select Case Me.SectionTypeCombo.SelectedIndex
                     Case NumericConstants.GetInt(0)  ' Channel
-                        For i = NumericConstants.GetInt(1) To Project3D.ChanelProfiles.Count - NumericConstants.GetInt(0)
-                            Me.IndexComboBox.Items.Add(Project3D.ChanelProfiles.Item(i).Name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.ChanelProfiles.Count - NumericConstants.GetInt(0)
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.ChanelProfiles.Item(i).Name)
                         Next i
                         IndexComboBox.SelectedIndex = NumericConstants.GetInt(1)
 
                     Case NumericConstants.GetInt(3) ' tubulares   
-                        For i = NumericConstants.GetInt(1) To Project3D.Utubes.Count - NumericConstants.GetInt(0)
-                            Me.IndexComboBox.Items.Add(Project3D.Utubes.Item(i).Name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.Utubes.Count - NumericConstants.GetInt(0)
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.Utubes.Item(i).Name)
                         Next i
                         IndexComboBox.SelectedIndex = NumericConstants.GetInt(1)
 
                     Case Else
                         'I section
-                        For i = NumericConstants.GetInt(1) To Project3D.IsectDataV.Count - NumericConstants.GetInt(0)
-                            Me.IndexComboBox.Items.Add(Project3D.IsectDataV.Item(i).name)
+                        For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.IsectDataV.Count - NumericConstants.GetInt(0)
+                            Me.IndexComboBox.Items.Add(CountryLookup.Project3D.IsectDataV.Item(i).name)
                         Next i
 
                 End Select
@@ -565,7 +565,7 @@ Partial Public Class FRM_ModSupport
 
             Me.MainTabs2.TabPages.Remove(PrestressTab)
             Me.MainTabs2.TabPages.Remove(DetailTab)
-            Me.ElementPanel.Visible = Project3D.DesignSections(Me._sectionIndex).UseSprings
+            Me.ElementPanel.Visible = CountryLookup.Project3D.DesignSections(Me._sectionIndex).UseSprings
 
             Me.SectionGroup11.Visible = CBool(NumericConstants.GetInt(1))
             Me.ModGroup.Visible = CBool(NumericConstants.GetInt(1))

@@ -15,9 +15,9 @@ Partial Public Class FRM_ModSupport
         _pageCount = MyStage
         _sectionIndex = nSectionCur1
 
-        _sectionIndex = GetMyDSparent(Project3D.DesignSections, _sectionIndex)
-        UpdateMyUnits(Project3D.DesignSections(_sectionIndex).MyUnits)
-        _currentSettings = Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP)
+        _sectionIndex = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, _sectionIndex)
+        UpdateMyUnits(CountryLookup.Project3D.DesignSections(_sectionIndex).MyUnits)
+        _currentSettings = CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP)
         _criticalIndex = MyCurrentSP
         If AppState.LanguageIndex = 1 Then
             DepthNumericUpDown.LabelText = GR(57961)
@@ -26,10 +26,10 @@ Partial Public Class FRM_ModSupport
             FirstOptionCheckBox.Text = GR(57824)
         End If
         Me.Text = Me.Text & GR(51578) & CStr(MyStage)
-        If Not Project3D.DesignSections(_sectionIndex).UseSprings Then DetailLabel06.Visible = False
+        If Not CountryLookup.Project3D.DesignSections(_sectionIndex).UseSprings Then DetailLabel06.Visible = False
         RfixTextBox.Visible = True : BottomLabel.Visible = True : RfixLabel.Visible = True
         SpringPanel.Visible = True
-        ProjectInfoLabel.Text = Project3D.GeneralInfo.SectionsUnit & ": " & Project3D.GeneralInfo.MominalTopSectionNumber & GR(57695)
+        ProjectInfoLabel.Text = MOD_3D_Project.Project3D.GeneralInfo.SectionsUnit & ": " & MOD_3D_Project.Project3D.GeneralInfo.MominalTopSectionNumber & GR(57695)
         Dim myHelixIndex As Integer
         PileTypeCombo.Items.Clear()
         For myHelixIndex = 2 To LookupStrings.GetUpperBound(0)
@@ -38,27 +38,27 @@ Partial Public Class FRM_ModSupport
         'Shared walls 
 
         ElementPanel.Visible = True : AdjustStiffnessCheck.Visible = True
-        UpdateSharedSupList(Project3D.DesignSections(_sectionIndex).MySupports, ExtraComboBox)
+        UpdateSharedSupList(CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports, ExtraComboBox)
 
         IndexLabel.Text = IndexLabel.Text & GR(57836) & _currentSettings.WallIndex & GR(60331) & _currentSettings.WallIndexEnd
-        If _currentSettings.WallIndex > Project3D.DesignSections(_sectionIndex).GetNumberOfWalls() Then
-            _currentSettings.WallIndex = Project3D.DesignSections(_sectionIndex).GetNumberOfWalls()
+        If _currentSettings.WallIndex > CountryLookup.Project3D.DesignSections(_sectionIndex).GetNumberOfWalls() Then
+            _currentSettings.WallIndex = CountryLookup.Project3D.DesignSections(_sectionIndex).GetNumberOfWalls()
         End If
         If _currentSettings.WallIndex < 0 Then
             _currentSettings.WallIndex = 0
-            If Project3D.DesignSections(_sectionIndex).UseRightWall AndAlso (_currentSettings.BaseOffset >= Project3D.DesignSections(_sectionIndex).WallRTs(1).MyWall.X) = True And (_currentSettings.BaseOffset <= Project3D.DesignSections(_sectionIndex).WallRTs(1).MyWall.X + Project3D.DesignSections(_sectionIndex).WallRTs(1).MyWall.W) = True Then
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).UseRightWall AndAlso (_currentSettings.BaseOffset >= CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(1).MyWall.X) = True And (_currentSettings.BaseOffset <= CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(1).MyWall.X + CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(1).MyWall.W) = True Then
                 _currentSettings.WallIndex = 1
             End If
         End If
         _matIndex = _currentSettings.MatIndex
         _columnIndex = _currentSettings.MatType
-        _stepValue = Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex).MyWall.Top
-        _bottomLimit = _stepValue - Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex).MyWall.L
+        _stepValue = CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex).MyWall.Top
+        _bottomLimit = _stepValue - CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex).MyWall.L
         Try
-            If Project3D.DesignSections(_sectionIndex).Slabs.Count = 0 Then
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs.Count = 0 Then
             Else
-                _stepValue = System.Math.Max(_stepValue, Project3D.DesignSections(_sectionIndex).Slabs(0).WallElementTopCurrentStage(MyStage, Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex), Project3D.DesignSections(_sectionIndex).Slabs, _currentSettings.WallIndex))
-                _bottomLimit = System.Math.Min(_bottomLimit, Project3D.DesignSections(_sectionIndex).Slabs(0).WallElementBottomCurrentStage(MyStage, Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex), Project3D.DesignSections(_sectionIndex).Slabs, _currentSettings.WallIndex))
+                _stepValue = System.Math.Max(_stepValue, CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs(0).WallElementTopCurrentStage(MyStage, CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex), CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs, _currentSettings.WallIndex))
+                _bottomLimit = System.Math.Min(_bottomLimit, CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs(0).WallElementBottomCurrentStage(MyStage, CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex), CountryLookup.Project3D.DesignSections(_sectionIndex).Slabs, _currentSettings.WallIndex))
             End If
 
 
@@ -67,17 +67,17 @@ Partial Public Class FRM_ModSupport
         End Try
         Try
 
-            CorrelationPicker.YAxisTitle = CorrelationPicker.YAxisTitle & " (" & Project3D.GeneralInfo.SectionsUnit & GR(57862)
-            CorrelationPicker.XAxisTitle = CorrelationPicker.XAxisTitle & " (" & Project3D.GeneralInfo.HorizontalUnit & GR(57862)
+            CorrelationPicker.YAxisTitle = CorrelationPicker.YAxisTitle & " (" & MOD_3D_Project.Project3D.GeneralInfo.SectionsUnit & GR(57862)
+            CorrelationPicker.XAxisTitle = CorrelationPicker.XAxisTitle & " (" & MOD_3D_Project.Project3D.GeneralInfo.HorizontalUnit & GR(57862)
             CorrelationPicker.showPanel(False)
 
             ModGrid.Enabled = False
-            If Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Type = 3 And Project3D.DesignSections(_sectionIndex).Stages(MyStage).IsCalculated And Project3D.DesignSections(_sectionIndex).IsCalculated Then
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Type = 3 And CountryLookup.Project3D.DesignSections(_sectionIndex).Stages(MyStage).IsCalculated And CountryLookup.Project3D.DesignSections(_sectionIndex).IsCalculated Then
                 CorrelationPicker.Visible = True
                 CorrelationPicker.Enabled = True
                 DetailLabel07.Visible = False
-                UpdateMomentEnv(Project3D.Slabs(Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Index), Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Index,
-                                Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).AxialForces, Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).MomentsPrimary, Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Spacing, Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).FS_ULT(MyStage))
+                UpdateMomentEnv(CountryLookup.Project3D.Slabs(CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Index), CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Index,
+                                CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).AxialForces, CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).MomentsPrimary, CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).Spacing, CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).FS_ULT(MyStage))
             Else
                 DetailLabel07.Visible = True
                 CorrelationPicker.Enabled = False
@@ -86,11 +86,11 @@ Partial Public Class FRM_ModSupport
 
         End Try
 
-        UpdateHeelBlocks(Project3D.DesignSections(_sectionIndex))
+        UpdateHeelBlocks(CountryLookup.Project3D.DesignSections(_sectionIndex))
 
 
         UpdateSupportForm(_currentSettings, MyStage)
-        UpdateResults(Project3D.DesignSections(nSectionCur1).MySupports(MyCurrentSP), MyStage)
+        UpdateResults(CountryLookup.Project3D.DesignSections(nSectionCur1).MySupports(MyCurrentSP), MyStage)
 
         _modeIndex = _currentSettings.Index
         DisableNotApplicableItemsForTwoWalls(_currentSettings.Type, _currentSettings)
@@ -103,10 +103,10 @@ Partial Public Class FRM_ModSupport
             Right0DegAltMenuItem.Text = GR(60027)
         End If
 
-        If Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex).MyWall.UseRT_Wall Then
+        If CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(_currentSettings.WallIndex).MyWall.UseRT_Wall Then
             RtWallBox.Enabled = True
         End If
-        If _currentSettings.Type = 3 AndAlso Project3D.DesignSections(_sectionIndex).ConcCodeIndex > 1 Then ConcreteCodeLabel.Visible = True
+        If _currentSettings.Type = 3 AndAlso CountryLookup.Project3D.DesignSections(_sectionIndex).ConcCodeIndex > 1 Then ConcreteCodeLabel.Visible = True
         ChangeTypeCheckBox.Checked = True
         ChangeTypeCheckBox.Checked = False
         If AppState.LanguageIndex = 1 Then
@@ -117,17 +117,17 @@ Partial Public Class FRM_ModSupport
 
         If GetValues = True Then
             ValuesAreChangedB = True
-            GetSupport(Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP), MyStage)
+            GetSupport(CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP), MyStage)
 
-            Recheck_SupportLengths(Project3D.DesignSections(_sectionIndex).MySupports, Project3D.DesignSections(_sectionIndex).WallRTs(0).Stages, Project3D.DesignSections(_sectionIndex).ProjectInfo, Project3D.DesignSections(_sectionIndex), Project3D)
-            If Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).WallIndex < 0 Then Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).WallIndex = _currentSettings.WallIndex
+            Recheck_SupportLengths(CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports, CountryLookup.Project3D.DesignSections(_sectionIndex).WallRTs(0).Stages, CountryLookup.Project3D.DesignSections(_sectionIndex).ProjectInfo, CountryLookup.Project3D.DesignSections(_sectionIndex), CountryLookup.Project3D)
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).WallIndex < 0 Then CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).WallIndex = _currentSettings.WallIndex
 
             Try
-                If Project3D.DesignSections(_sectionIndex).MySlideStabilities.Count = 0 Then
+                If CountryLookup.Project3D.DesignSections(_sectionIndex).MySlideStabilities.Count = 0 Then
                 Else
-                    For mySSI As Integer = 0 To Project3D.DesignSections(_sectionIndex).MySlideStabilities.Count - 1
-                        If Project3D.DesignSections(_sectionIndex).MySlideStabilities(mySSI).Supportindex = MyCurrentSP Then
-                            Project3D.DesignSections(_sectionIndex).MySlideStabilities(mySSI).PassSupportCoordinates(Project3D.DesignSections(_sectionIndex), MyStage, Project3D.Center3DX, mySSI, Project3D.Mintiken, Project3D.Maxtiken, Project3D)
+                    For mySSI As Integer = 0 To CountryLookup.Project3D.DesignSections(_sectionIndex).MySlideStabilities.Count - 1
+                        If CountryLookup.Project3D.DesignSections(_sectionIndex).MySlideStabilities(mySSI).Supportindex = MyCurrentSP Then
+                            CountryLookup.Project3D.DesignSections(_sectionIndex).MySlideStabilities(mySSI).PassSupportCoordinates(CountryLookup.Project3D.DesignSections(_sectionIndex), MyStage, CountryLookup.Project3D.Center3DX, mySSI, CountryLookup.Project3D.Mintiken, CountryLookup.Project3D.Maxtiken, CountryLookup.Project3D)
                         End If
                     Next
                 End If
@@ -136,14 +136,14 @@ Partial Public Class FRM_ModSupport
             End Try
             Try
                 Dim tempDbl As Double = DepthNumericUpDown.Value
-                Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).MomentEffective = tempDbl
+                CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).MomentEffective = tempDbl
             Catch ex As Exception
 
             End Try
 
 
-            If Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).SupportIsSteep Then Project3D.DesignSections(_sectionIndex).AdjustForSteepSupportWithAsk()
-            ExamineAllLinks(_sectionIndex, Project3D.DesignSections)
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).MySupports(MyCurrentSP).SupportIsSteep Then CountryLookup.Project3D.DesignSections(_sectionIndex).AdjustForSteepSupportWithAsk()
+            SummaryTableBuilder.ExamineAllLinks(_sectionIndex, CountryLookup.Project3D.DesignSections)
         End If
 
         MyBase.Dispose()

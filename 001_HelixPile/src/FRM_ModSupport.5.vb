@@ -11,7 +11,7 @@ Partial Public Class FRM_ModSupport
             ValidatePositiveNumber(sender)
             Dim S = CDbl(sender.Text)
 
-            If Project3D.DesignSections(_sectionIndex).Design.UnitSystem = 0 Then
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).Design.UnitSystem = 0 Then
                 If S < 60 And ModeSelector.SelectedIndex = 1 Then
                     If MsgBox("S=60" & " Not recomend", 4 + 16) = 7 Then
                         sender.Text = 16
@@ -54,7 +54,7 @@ Partial Public Class FRM_ModSupport
                 tName = UnitConversions.AppTitle & " FRM_BoreholeLenghtUp help"
             End If
             Dim Message As String
-            If Project3D.DesignSections(_sectionIndex).Design.UnitSystem = 0 Then
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).Design.UnitSystem = 0 Then
                 If Lfree < 96 And ModeSelector.SelectedIndex = 1 Then
                     Message = "Lfree=3"
                     Message = Message & " Not recomend R033-05 <Использование стальных элементов конструкции для крепления концентраторов-протекторов к стволу забоя из стержневой арматуры и круглой ее в качестве поперечных элементов>"
@@ -98,7 +98,7 @@ Partial Public Class FRM_ModSupport
                 tNamefix = UnitConversions.AppTitle & " FRM_BoreholeLenghtDown help"
             End If
             Dim Message As String
-            If Project3D.DesignSections(_sectionIndex).Design.UnitSystem = 0 Then
+            If CountryLookup.Project3D.DesignSections(_sectionIndex).Design.UnitSystem = 0 Then
                 If Lfix < 96 And ModeSelector.SelectedIndex = 1 Then
                     Message = "Lfix=3"
                     Message = Message & " Not recomend R033-05 <Использование стальных элементов конструкции для крепления концентраторов-протекторов к стволу забоя из стержневой арматуры и круглой ее в качестве поперечных элементов>"
@@ -169,7 +169,7 @@ Partial Public Class FRM_ModSupport
             Dim tStage1 = CInt(sender.text)
             sender.text = tStage1
             Dim Stages As Integer = CInt(MaxStageBox.Text)
-            Stages = Math.Max(Stages, Project3D.DesignSections(_sectionIndex).Nstages)
+            Stages = Math.Max(Stages, CountryLookup.Project3D.DesignSections(_sectionIndex).Nstages)
             Dim Ninit As Integer = 1
             If tStage1 < Ninit Or tStage1 > Stages Then Throw New Exception("Pr1=" & Ninit & ", but Pr1>" & Stages)
         Catch ex As Exception
@@ -186,7 +186,7 @@ Partial Public Class FRM_ModSupport
             ValidatePositiveNumber(sender)
             Dim tStage2 = CInt(sender.Text)
             sender.text = tStage2
-            Dim Stages As Integer = Project3D.DesignSections(_sectionIndex).Nstages
+            Dim Stages As Integer = CountryLookup.Project3D.DesignSections(_sectionIndex).Nstages
             Dim Ninit As Integer = CInt(MinStageBox.Text)
             Ninit = Math.Max(1, Ninit)
             If tStage2 < Ninit Or tStage2 > Stages Then Throw New Exception("Pr2=" & Ninit & ", but Pr2>" & Stages)

@@ -241,8 +241,8 @@ Public Class FRM_MultipleSelect
                     RealPoint = True
                 End If
                 If n >= 0 Then
-                    Dim FRM As New FRM_Coordinates(DesignSections(nSection).Stages(StageNumber).LeftSurface(PointLeft(i)).X, DesignSections(nSection).Stages(StageNumber).LeftSurface(PointLeft(i)).Y, RealPoint, True,
-                            DesignSections(nSection).ProjectInfo.Left, DesignSections(nSection).ProjectInfo.Right, DesignSections(nSection).ProjectInfo.Bottom, DesignSections(nSection).ProjectInfo.Top, nSection)
+                    Dim FRM As New FRM_Coordinates(CountryLookup.DesignSections(nSection).Stages(StageNumber).LeftSurface(PointLeft(i)).X, CountryLookup.DesignSections(nSection).Stages(StageNumber).LeftSurface(PointLeft(i)).Y, RealPoint, True,
+                            CountryLookup.DesignSections(nSection).ProjectInfo.Left, CountryLookup.DesignSections(nSection).ProjectInfo.Right, CountryLookup.DesignSections(nSection).ProjectInfo.Bottom, CountryLookup.DesignSections(nSection).ProjectInfo.Top, nSection)
                     FRM.Dispose()
                     Exit Sub
                 End If
@@ -298,8 +298,8 @@ Public Class FRM_MultipleSelect
             Dim mStages As List(Of StageListHelpers.StageSettings)
             ' 
             If RadioLineLoads.Checked Then
-                DesignSections(nSection).LineLoads.RemoveAt(i)
-                mStages = DesignSections(nSection).Stages()
+                CountryLookup.DesignSections(nSection).LineLoads.RemoveAt(i)
+                mStages = CountryLookup.DesignSections(nSection).Stages()
                 ResetCalculated(mStages, LineLoads(i), True)
                 Exit Sub
             End If
@@ -307,16 +307,16 @@ Public Class FRM_MultipleSelect
             If RadioSupports.Checked Then
                 Dim NewSupport As New CodeTables.PileModel
                 ' 
-                NewSupport.Erase_HelicalSupport(HelicalSupports(i), DesignSections(nSection).Anchors3, DesignSections(nSection), True)
-                mStages = DesignSections(nSection).Stages()
-                ResetCalculated(mStages, DesignSections(nSection).CurrentStage, True)
+                NewSupport.Erase_HelicalSupport(HelicalSupports(i), CountryLookup.DesignSections(nSection).Anchors3, CountryLookup.DesignSections(nSection), True)
+                mStages = CountryLookup.DesignSections(nSection).Stages()
+                ResetCalculated(mStages, CountryLookup.DesignSections(nSection).CurrentStage, True)
                 Exit Sub
             End If
             '
             If RadioSurcharges.Checked Then
-                DesignSections(nSection).Surcharges.RemoveAt(i)
-                mStages = DesignSections(nSection).Stages()
-                ResetCalculated(mStages, DesignSections(nSection).CurrentStage, True)
+                CountryLookup.DesignSections(nSection).Surcharges.RemoveAt(i)
+                mStages = CountryLookup.DesignSections(nSection).Stages()
+                ResetCalculated(mStages, CountryLookup.DesignSections(nSection).CurrentStage, True)
                 Exit Sub
             End If
         Else

@@ -20,7 +20,7 @@ Public Class FRM_OptimizeSlabsSelect
         ' This call is required by the designer.
         InitializeComponent()
         Dim ID As Integer = AppState.ActiveDesignSectionId
-        Dim ds() As DesignSection = ModelInfo.DesignSections()
+        Dim ds() As MOD_DesignSection.DesignSection = ModelInfo.DesignSections()
         ID = GetMyDSparent(ds, ID)
         For I As Integer = 0 To tempS.GetUpperBound(0)
             FirstList.Items.Add(tempS(I))
@@ -30,7 +30,7 @@ Public Class FRM_OptimizeSlabsSelect
         If GetValsB = True Then
             MyVAL = FirstList.SelectedIndex()
             ds = ModelInfo.DesignSections()
-            ExamineAllLinks(ID, ds)
+            SummaryTableBuilder.ExamineAllLinks(ID, ds)
         End If
 
     End Sub
@@ -40,7 +40,7 @@ Public Class FRM_OptimizeSlabsSelect
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
         Dim ID As Integer = AppState.ActiveDesignSectionId
-        Dim ds() As DesignSection = ModelInfo.DesignSections()
+        Dim ds() As MOD_DesignSection.DesignSection = ModelInfo.DesignSections()
         ID = GetMyDSparent(ds, ID)
         For I As Integer = 0 To tempS.GetUpperBound(0)
             FirstList.Items.Add(tempS(I))
@@ -53,7 +53,7 @@ Public Class FRM_OptimizeSlabsSelect
         If GetValsB = True Then
             MyVAL = FirstList.SelectedIndex()
             ds = ModelInfo.DesignSections()
-            ExamineAllLinks(ID, ds)
+            SummaryTableBuilder.ExamineAllLinks(ID, ds)
         End If
 
     End Sub

@@ -25,7 +25,7 @@ Public Class FRM_PilePlugging
                     GetForm(ModelInfo.DesignSections(parentDS).Stages(staNO).d)
                 Next
                 ResetCalculatedDesignSection(ModelInfo.DesignSections(parentDS), False)
-                ExamineAllLinks(parentDS, ModelInfo.DesignSections)
+                SummaryTableBuilder.ExamineAllLinks(parentDS, ModelInfo.DesignSections)
             End If
             'APPLY to All Design Sections
             If ApplyToAllSectionsCheckBox.Checked Then
@@ -69,7 +69,7 @@ Public Class FRM_PilePlugging
 
 #Region "FORM"
 
-    Private Sub updateFRM(ByRef stage As Stage.ExposureClassHelper)
+    Private Sub updateFRM(ByRef stage As MOD_StageClass.Stage.ExposureClassHelper)
 
         AnalysisMethodComboBox.SelectedIndex = stage.PlugAnalysisMethod 'initialized to Pile Axis
         DepthModeComboBox.SelectedIndex = stage.PlugDepthMode
@@ -79,7 +79,7 @@ Public Class FRM_PilePlugging
 
     End Sub
 
-    Private Sub GetForm(ByRef stage As Stage.ExposureClassHelper)
+    Private Sub GetForm(ByRef stage As MOD_StageClass.Stage.ExposureClassHelper)
 
         stage.PlugAnalysisMethod = AnalysisMethodComboBox.SelectedIndex
         stage.PlugDepthMode = DepthModeComboBox.SelectedIndex 'initialized to Pile Axis

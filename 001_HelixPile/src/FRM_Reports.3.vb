@@ -240,9 +240,9 @@ Partial Public Class FRM_Reports
             Dim i As Integer = md.designSection
             Dim j As Integer = md.stage
             If j = -1 Then
-                DesignSections(i).IncludeInReport = e.Node.Checked
+                CountryLookup.DesignSections(i).IncludeInReport = e.Node.Checked
             Else
-                DesignSections(i).Stages(j).IncludeInReport = e.Node.Checked
+                CountryLookup.DesignSections(i).Stages(j).IncludeInReport = e.Node.Checked
             End If
         Catch ex As Exception
 
@@ -302,7 +302,7 @@ Partial Public Class FRM_Reports
     Public Sub New()
         MyBase.new()
 
-        initlialize()
+        ReportModule.initlialize()
 
         InitializeComponent()
 
@@ -312,8 +312,8 @@ Partial Public Class FRM_Reports
 
         InitFormLocale()
 
-        If LogoImage IsNot Nothing Then
-            imgReportLogo.Image = Image.FromHbitmap(LogoImage.GetHbitmap)
+        If ReportModule.LogoImage IsNot Nothing Then
+            imgReportLogo.Image = Image.FromHbitmap(ReportModule.LogoImage.GetHbitmap)
         End If
 
         If Not defaultTemplateInitialized Then
@@ -441,7 +441,7 @@ Partial Public Class FRM_Reports
     Private Sub brep111_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep111.ButtonClick, brep111Menu.Click
         Me.Cursor = Cursors.WaitCursor
 
-        Dim rp As XtraReport = createReportQuickSummary(CURRENT_DESIGN_SECTION, True, True)
+        Dim rp As XtraReport = ReportModule.createReportQuickSummary(CURRENT_DESIGN_SECTION, True, True)
 
         If Not rp Is Nothing Then
             Dim pt As New ReportPrintTool(rp)
@@ -456,7 +456,7 @@ Partial Public Class FRM_Reports
     Private Sub brep121_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep121.Click
         Me.Cursor = Cursors.WaitCursor
 
-        Dim rp As XtraReport = createReportQuickSummaryAllDS()
+        Dim rp As XtraReport = ReportModule.createReportQuickSummaryAllDS()
 
         If Not rp Is Nothing Then
             Dim pt As New ReportPrintTool(rp)
@@ -471,7 +471,7 @@ Partial Public Class FRM_Reports
     Private Sub brep131_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep131.Click
         Me.Cursor = Cursors.WaitCursor
 
-        Dim rp As XtraReport = createReportQuickSummaryScreen(CURRENT_DESIGN_SECTION, DesignSections(CURRENT_DESIGN_SECTION).results)
+        Dim rp As XtraReport = ReportModule.createReportQuickSummaryScreen(CURRENT_DESIGN_SECTION, CountryLookup.DesignSections(CURRENT_DESIGN_SECTION).results)
 
         If Not rp Is Nothing Then
             Dim pt As New ReportPrintTool(rp)
@@ -487,7 +487,7 @@ Partial Public Class FRM_Reports
     Private Sub brep211_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep211.ButtonClick, brep211Menu.Click
         Me.Cursor = Cursors.WaitCursor
 
-        Dim rp As XtraReport = createReportFromTemplate(template, CURRENT_DESIGN_SECTION, True, True, OptionIncludeWallElementsB)
+        Dim rp As XtraReport = ReportModule.createReportFromTemplate(template, CURRENT_DESIGN_SECTION, True, True, OptionIncludeWallElementsB)
 
         If Not rp Is Nothing Then
             Dim pt As New ReportPrintTool(rp)
@@ -503,7 +503,7 @@ Partial Public Class FRM_Reports
     Private Sub brep221_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep221.Click, brep221Button.Click
         Me.Cursor = Cursors.WaitCursor
 
-        Dim rp As XtraReport = createReportFromTemplateSelDS(template, OptionIncludeWallElementsB)
+        Dim rp As XtraReport = ReportModule.createReportFromTemplateSelDS(template, OptionIncludeWallElementsB)
 
         If Not rp Is Nothing Then
             Dim pt As New ReportPrintTool(rp)
@@ -518,7 +518,7 @@ Partial Public Class FRM_Reports
     Private Sub brep231_Click(ByVal sender As Object, ByVal e As EventArgs) Handles brep231.Click
         Me.Cursor = Cursors.WaitCursor
 
-        Dim rp As XtraReport = createReportFromTemplateSelDS(template, OptionIncludeWallElementsB)
+        Dim rp As XtraReport = ReportModule.createReportFromTemplateSelDS(template, OptionIncludeWallElementsB)
 
         If Not rp Is Nothing Then
             Dim pt As New ReportPrintTool(rp)

@@ -15,38 +15,38 @@ Public Class FRM_SPT
       EnergyRatioColumn.Visible = False
 
       Dim i2, ic As Integer
-      If Project3D.Xs IsNot Nothing Then
-         ic = Project3D.Xs.Count - 1
+      If CountryLookup.Project3D.Xs IsNot Nothing Then
+         ic = CountryLookup.Project3D.Xs.Count - 1
          If ic >= 0 Then
             ReDim spt_db(ic)
             ReDim origIndex(ic)
-            For i As Integer = 0 To Project3D.Xs.Count - 1
+            For i As Integer = 0 To CountryLookup.Project3D.Xs.Count - 1
                spt_db(i) = New SptAnalysis.BoringRecord
                origIndex(i) = i
-               Project3D.Xs(i).CopyTo(spt_db(i))
-               BoringList.Items.Add(Project3D.Xs(i).Name)
+               CountryLookup.Project3D.Xs(i).CopyTo(spt_db(i))
+               BoringList.Items.Add(CountryLookup.Project3D.Xs(i).Name)
             Next
             BoringList.SelectedIndex = Math.Max(iRec, 0)
          End If
       End If
       EnableBoxes(spt_db)
 
-      ProjectLabel.Text = GeneralInfo().pan
+      ProjectLabel.Text = MOD_3D_Project.GeneralInfo().pan
 
       Me.ShowDialog()
 
       If GetValues Then
          If Me.spt_db IsNot Nothing Then
             i2 = Me.spt_db.GetUpperBound(0)
-            Project3D.Xs.Clear()
+            CountryLookup.Project3D.Xs.Clear()
             For i As Integer = 0 To i2
-               Project3D.Xs.Add(New SptAnalysis.BoringRecord)
-               Me.spt_db(i).CopyTo(Project3D.Xs(i))
+               CountryLookup.Project3D.Xs.Add(New SptAnalysis.BoringRecord)
+               Me.spt_db(i).CopyTo(CountryLookup.Project3D.Xs(i))
             Next
          Else
-            Project3D.Xs.Clear()
+            CountryLookup.Project3D.Xs.Clear()
          End If
-         ExamineDSforSPT(DesignSections(), origIndex)
+         ExamineDSforSPT(CountryLookup.DesignSections(), origIndex)
       End If
    End Sub
    Private Sub UpdateSPTgrid(ByRef but As SptAnalysis.BoringRecord)
@@ -107,7 +107,7 @@ Public Class FRM_SPT
       ReDim Preserve origIndex(grapa)
       spt_db(grapa) = New SptAnalysis.BoringRecord
       origIndex(grapa) = -1
-      spt_db(grapa).TopEL = Project3D.Borings(DesignSections(AppState.ActiveDesignKey).BoringIndex).Z
+      spt_db(grapa).TopEL = CountryLookup.Project3D.Borings(CountryLookup.DesignSections(AppState.ActiveDesignKey).BoringIndex).Z
       If grapa > 0 Then
          spt_db(grapa - 1).CopyTo(spt_db(grapa))
          ReDim Preserve spt_db(grapa).Points(0)
@@ -236,7 +236,7 @@ Public Class FRM_SPT
       [out] += 176
       Dim index As Integer
       Dim step0 As Double = 60
-      If GeneralInfo().UnitSystem > 1 Then step0 = 83
+      If MOD_3D_Project.GeneralInfo().UnitSystem > 1 Then step0 = 83
 
       Try
          ReDim Preserve spt_db(graPa).Points([out])
@@ -327,7 +327,7 @@ Public Class FRM_SPT
    Private Sub TXTZ_Validating(ByVal a As Object, ByVal b As System.ComponentModel.CancelEventArgs) Handles TopElevationBox.Validating
       Dim X As Double
       Try
-         ValidatePositiveNumber(a)
+         UnitConversions.ValidatePositiveNumber(a)
          X = a.Text
       Catch ex As Exception
          Dim err As Exception = ex
@@ -344,7 +344,7 @@ Public Class FRM_SPT
    Private Sub TXT_Neff_Validating(ByVal a As Object, ByVal b As System.ComponentModel.CancelEventArgs) Handles EfficiencyBox.Validating
       Dim X As Double
       Try
-         ValidateNumber(a, 8, 88, "num. efficiency factor")
+         UnitConversions.ValidateNumber(a, 8, 88, "num. efficiency factor")
          X = a.Text
       Catch ex As Exception
          Dim err As Exception = ex

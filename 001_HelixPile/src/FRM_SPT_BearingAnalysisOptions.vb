@@ -13,8 +13,8 @@ Public Class FRM_SPT_BearingAnalysisOptions
 
         If GetValues Then
             GetFrm(SptAnalysis.Analysis)
-            Dim DesignSections As DesignSection() = ModelInfo.DesignSections
-            ResetALLDesignSections(DesignSections)
+            Dim DesignSections As MOD_DesignSection.DesignSection() = ModelInfo.DesignSections
+            SummaryTableBuilder.ResetALLDesignSections(DesignSections)
         End If
 
 

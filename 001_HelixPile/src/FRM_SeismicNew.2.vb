@@ -50,16 +50,16 @@ Partial Public Class FRM_SeismicNew
 
         Dim myparent As Integer
         Dim des As Integer = nDES
-        myparent = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, des)
+        myparent = SummaryTableBuilder.GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, des)
         _counter3 = myparent
-        If Project3D.DesignSections(nDES).UseSprings Then
+        If MOD_3D_Project.Project3D.DesignSections(nDES).UseSprings Then
             _flag3 = NumericConstants.GetInt2(0) <> 0
         Else
             _flag3 = NumericConstants.GetInt2(1) <> 0
         End If
 
         'disegna la sezione di calcolo
-        Update_CalcForm(Project3D.DesignSections(AppState.ActiveDesignKey).Stages(MyN), Project3D.DesignSections(myparent))
+        Update_CalcForm(MOD_3D_Project.Project3D.DesignSections(AppState.ActiveDesignKey).Stages(MyN), MOD_3D_Project.Project3D.DesignSections(myparent))
 
         _counter4 = NumericConstants.GetInt2(1)
 
@@ -72,13 +72,13 @@ Partial Public Class FRM_SeismicNew
         _counter4 = -1
 
         'inserisco i titoli
-        NoteLabel.Text = Project3D.GeneralInfo.pan & m51
-        UnitLabel.Text = Project3D.GeneralInfo.pan & m115
-        UnitLabelOne.Text = Project3D.GeneralInfo.d
-        UnitLabelFive.Text = Project3D.GeneralInfo.UnitName
-        UnitLabelFour.Text = Project3D.GeneralInfo.UnitName
-        ManualLabel.Text = Project3D.GeneralInfo.pan
-        ManualNoteLabel.Text = Project3D.GeneralInfo.d
+        NoteLabel.Text = MOD_3D_Project.Project3D.GeneralInfo.pan & m51
+        UnitLabel.Text = MOD_3D_Project.Project3D.GeneralInfo.pan & m115
+        UnitLabelOne.Text = MOD_3D_Project.Project3D.GeneralInfo.d
+        UnitLabelFive.Text = MOD_3D_Project.Project3D.GeneralInfo.UnitName
+        UnitLabelFour.Text = MOD_3D_Project.Project3D.GeneralInfo.UnitName
+        ManualLabel.Text = MOD_3D_Project.Project3D.GeneralInfo.pan
+        ManualNoteLabel.Text = MOD_3D_Project.Project3D.GeneralInfo.d
 
         _flag4 = NumericConstants.GetInt2(1) <> 0
 
@@ -86,12 +86,12 @@ Partial Public Class FRM_SeismicNew
 
         If GetValues Then
             Try
-                GetCalcData(MyN, EditRight, EditBoth, Project3D.DesignSections(myparent))
+                GetCalcData(MyN, EditRight, EditBoth, CountryLookup.Project3D.DesignSections(myparent))
             Catch ex As Exception
 
             End Try
 
-            ExamineAllLinks(myparent, Project3D.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(myparent, MOD_3D_Project.Project3D.DesignSections)
         End If
 
         MyBase.Dispose()

@@ -11,13 +11,13 @@ Public Class FRM_Select_SoilCode
         InitializeComponent()
         nDES = nDES1
         ' Add any initialization after the InitializeComponent() call.
-        UpdateMyFRM(DesignSections(nDES).Stages(MyN))
+        UpdateMyFRM(CountryLookup.DesignSections(nDES).Stages(MyN))
         FirstStageBox.Text = MyN
-        StageCountBox.Text = DesignSections(nDES).Stages.Count - 1
+        StageCountBox.Text = CountryLookup.DesignSections(nDES).Stages.Count - 1
         ShowDialog()
         If GetVals Then
             GetFRMvalues(MyN)
-            ResetCalculatedDesignSection(DesignSections(nDES), False)
+            ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(nDES), False)
         End If
     End Sub
     Public Sub New(MyN As Integer, nDES1 As Integer, ByRef ForceCodeB As Boolean, ByRef CodeIndex As Integer, ByRef CaseIndex As Integer)
@@ -28,11 +28,11 @@ Public Class FRM_Select_SoilCode
         ' Add any initialization after the InitializeComponent() call.
         UpdateMyFRM(CodeIndex, CaseIndex, ForceCodeB)
         FirstStageBox.Text = MyN
-        StageCountBox.Text = DesignSections(nDES).Stages.Count - 1
+        StageCountBox.Text = CountryLookup.DesignSections(nDES).Stages.Count - 1
         ShowDialog()
         If GetVals Then
             GetFRMvalues(MyN)
-            ResetCalculatedDesignSection(DesignSections(nDES), False)
+            ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(nDES), False)
         End If
     End Sub
 
@@ -82,7 +82,7 @@ Public Class FRM_Select_SoilCode
         Dim V1 As Integer
         Dim V2 As Integer
         Dim n_end As Integer
-        n_end = DesignSections(nDES).Stages.Count - 1
+        n_end = CountryLookup.DesignSections(nDES).Stages.Count - 1
 
         If AllStagesRadio.Checked Then
             V1 = 0
@@ -106,17 +106,17 @@ Public Class FRM_Select_SoilCode
                 aviz = MsgBox("Την τρέχουσα Λυγισμική Επιφάνεια την θέτω χρήση για όλα τα Στάδια;", vbYesNo, "")
                 If aviz = vbYes Then
                     V1 = 0
-                    V2 = DesignSections(nDES).Stages.Count - 1
+                    V2 = CountryLookup.DesignSections(nDES).Stages.Count - 1
                 Else
                     Return
                 End If
             End If
             For i1 As Integer = V1 To V2
-                DesignSections(nDES).Stages(i1).UseMultipleCodes = x1
-                DesignSections(nDES).Stages(i1).SoilCode_Use = x2
+                CountryLookup.DesignSections(nDES).Stages(i1).UseMultipleCodes = x1
+                CountryLookup.DesignSections(nDES).Stages(i1).SoilCode_Use = x2
                 If x2 Then
-                    DesignSections(nDES).Stages(i1).SoilCode_Index = Code_Index
-                    DesignSections(nDES).Stages(i1).SoilCode_Case = Code_Case
+                    CountryLookup.DesignSections(nDES).Stages(i1).SoilCode_Index = Code_Index
+                    CountryLookup.DesignSections(nDES).Stages(i1).SoilCode_Case = Code_Case
                 End If
 
             Next
@@ -183,7 +183,7 @@ Public Class FRM_Select_SoilCode
             Codes(i) = New SoilCodeDefaults.SoilCodeSet
             Codes(i).ResetCases(0)
             Codes(i) = SoilCodeDefaults.ColumnList(i).Clone()
-            Codes_Active(i) = DesignSections(nDES).Stages(DesignSections(nDES).CurrentStage).Mult_Codes(i)
+            Codes_Active(i) = CountryLookup.DesignSections(nDES).Stages(CountryLookup.DesignSections(nDES).CurrentStage).Mult_Codes(i)
         Next
         Dim n1 As Integer = Codes_Active.GetUpperBound(0)
         Dim Codes_Active1(n1) As Boolean
@@ -278,9 +278,9 @@ Public Class FRM_Select_SoilCode
                     SoilCodeDefaults.ColumnList(j).Cases(0) = Codes(j).Cases(0)
                 Next
                 n = AppState.ActiveDesignKey
-                For i = 0 To DesignSections(n).Stages.Count - 1
+                For i = 0 To CountryLookup.DesignSections(n).Stages.Count - 1
                     For j = 0 To Codes_Active.GetUpperBound(0)
-                        DesignSections(n).Stages(i).Mult_CodesIsIncludedSet(j, CInt(Codes_Active(j)))
+                        CountryLookup.DesignSections(n).Stages(i).Mult_CodesIsIncludedSet(j, CInt(Codes_Active(j)))
                     Next
                 Next
             End If

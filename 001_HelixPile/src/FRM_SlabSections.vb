@@ -31,7 +31,7 @@ Public Class FRM_SlabSections
         InitFormLocale()
         ' Add any initialization after the InitializeComponent() call.
         UpdateMaterials1()
-        UpdateYieldStrengths(GeneralInfo())
+        UpdateYieldStrengths(CountryLookup.GeneralInfo())
 
         UpdateShapeLists()
 
@@ -48,7 +48,7 @@ Public Class FRM_SlabSections
         Next
         UpdateMyForm(ConcreteSections(selected_Section_index))
 
-        UpdateMyUnits(GeneralInfo)
+        UpdateMyUnits(CountryLookup.GeneralInfo)
         LstSections.SelectedIndex = selected_Section_index
 
         ShowDialog()
@@ -67,8 +67,8 @@ Public Class FRM_SlabSections
         Dim FloorStressArraysForItem = New FormulaFormatting.FractionBuilder
         ShearDesign.DesignState.AnalyzeConcreteElementsForAllItems(
                         True, True, FloorStressArraysForItem,
-                        MaterialCodes(DesignSections(0).ConcCodeIndex),
-                        Project3D.Concrete, Project3D.RebarSteel, Project3D.GeneralInfo, Project3D)
+                        MaterialCodes(CountryLookup.DesignSections(0).ConcCodeIndex),
+                        CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D)
     End Sub
 
 
@@ -89,12 +89,12 @@ Public Class FRM_SlabSections
         End If
     End Sub
     Private Sub UpdateMaterials1()
-        Try : UpdateMaterialList(Me.CbxConcreteMaterial, Project3D.Concrete) : Catch ex As Exception : End Try
-        Try : UpdateMaterialList(Me.CbxRebarMaterial, Project3D.RebarSteel) : Catch ex As Exception : End Try
+        Try : UpdateMaterialList(Me.CbxConcreteMaterial, CountryLookup.Project3D.Concrete) : Catch ex As Exception : End Try
+        Try : UpdateMaterialList(Me.CbxRebarMaterial, CountryLookup.Project3D.RebarSteel) : Catch ex As Exception : End Try
     End Sub
     Private Sub UpdateShapeLists()
-        UploadARebarCBX(CbxBottomRebar, Rebars, ShearDesign.DesignState.ClosestBarIndex)
-        UploadARebarCBX(CbxTopRebar, Rebars, ShearDesign.DesignState.ClosestBarIndex)
+        SlabDesign.UploadARebarCBX(CbxBottomRebar, CountryLookup.Rebars, ShearDesign.DesignState.ClosestBarIndex)
+        SlabDesign.UploadARebarCBX(CbxTopRebar, CountryLookup.Rebars, ShearDesign.DesignState.ClosestBarIndex)
     End Sub
 
     Private Sub UpdateMyForm(ByRef a As SlabReinforcement.Slab)
@@ -140,8 +140,8 @@ Public Class FRM_SlabSections
             Area = "cm2"
         End If
 
-        Dim1 = GeneralInfo.Finish
-        Area = GeneralInfo.Finish
+        Dim1 = CountryLookup.GeneralInfo.Finish
+        Area = CountryLookup.GeneralInfo.Finish
         Me.LblUnitHeight.Text = Dim1
         Me.LblUnitWidth.Text = Area
         Me.LblRebarUnit.Text = Stress
@@ -207,8 +207,8 @@ Public Class FRM_SlabSections
             If CbxBottomRebar.Text <> "" Then
                 a.BottomRebars(0).Name = CbxBottomRebar.Text
                 a.BottomRebars2(0).Name = CbxTopRebar.Text
-                a.BottomRebars(0) = RebarFrom(Rebars, a.BottomRebars(0).Name)
-                a.BottomRebars2(0) = RebarFrom(Rebars, a.BottomRebars2(0).Name)
+                a.BottomRebars(0) = SlabDesign.RebarFrom(CountryLookup.Rebars, a.BottomRebars(0).Name)
+                a.BottomRebars2(0) = SlabDesign.RebarFrom(CountryLookup.Rebars, a.BottomRebars2(0).Name)
             End If
         Catch ex As Exception
             a.BottomRebars(0).Name = "Empty"
@@ -223,7 +223,7 @@ Public Class FRM_SlabSections
         Index_c = CbxBottomRebar.SelectedIndex
         TheName = CbxBottomRebar.SelectedItem
         If Index_c >= 0 Then
-            ConcreteSections(Index).BottomRebars(0) = RebarFrom(Rebars, TheName)
+            ConcreteSections(Index).BottomRebars(0) = SlabDesign.RebarFrom(CountryLookup.Rebars, TheName)
         End If
     End Sub
     Private Sub CBX_Ry_SelectedIndexChanged(ByVal a As System.Object, ByVal b As System.EventArgs) Handles CbxTopRebar.SelectedIndexChanged
@@ -234,7 +234,7 @@ Public Class FRM_SlabSections
         Index_c = CbxTopRebar.SelectedIndex
         TheName = CbxTopRebar.SelectedItem
         If Index_c >= 0 Then
-            ConcreteSections(Index).BottomRebars2(0) = RebarFrom(Rebars, TheName)
+            ConcreteSections(Index).BottomRebars2(0) = SlabDesign.RebarFrom(CountryLookup.Rebars, TheName)
         End If
     End Sub
 
@@ -321,7 +321,7 @@ Public Class FRM_SlabSections
         txt = a.Text
         Index = LstSections.SelectedIndex
         Try
-            ConcreteSections(Index).BottomRebars(0) = RebarFrom(Rebars, txt)
+            ConcreteSections(Index).BottomRebars(0) = SlabDesign.RebarFrom(CountryLookup.Rebars, txt)
             ConcreteSections(Index).BottomRebars(0).Ast = Round(ConcreteSections(Index).BottomRebars(0).Ast, 3)
         Catch ex As Exception
         End Try
@@ -359,7 +359,7 @@ Public Class FRM_SlabSections
         txt = a.Text
         Index = LstSections.SelectedIndex
         Try
-            ConcreteSections(Index).BottomRebars2(0) = RebarFrom(Rebars, txt)
+            ConcreteSections(Index).BottomRebars2(0) = SlabDesign.RebarFrom(CountryLookup.Rebars, txt)
             ConcreteSections(Index).BottomRebars2(0).Ast = Round(ConcreteSections(Index).BottomRebars2(0).Ast, 3)
         Catch ex As Exception
         End Try

@@ -23,7 +23,7 @@ Partial Public Class FRM_SoilCodeSummary
             CaseComboBox.Items.Add(ProjectSections(0).Cases(l).Name)
             StandardCombo.Items.Add(ProjectSections(0).Cases(l).Name)
         Next
-        UpdateDSgrid(DesignSections)
+        UpdateDSgrid(CountryLookup.DesignSections)
         Try
             For Each sc In Profiles
                 _rows.Add(sc.Clone)
@@ -31,7 +31,7 @@ Partial Public Class FRM_SoilCodeSummary
         Catch ex As Exception
         End Try
         Try
-            UpdateUserCodeUsageFromDS(_rowFlags, DesignSections, _rows)
+            UpdateUserCodeUsageFromDS(_rowFlags, CountryLookup.DesignSections, _rows)
         Catch ex As Exception
         End Try
         Try
@@ -41,24 +41,24 @@ Partial Public Class FRM_SoilCodeSummary
         End Try
         Dim g As Integer
         Try
-            g = DesignSections.GetUpperBound(0)
+            g = CountryLookup.DesignSections.GetUpperBound(0)
             ReDim _rowFlags(g)
             For j As Integer = 0 To g
-                _rowFlags(j) = DesignSections(j).Stages(0).UseMultipleCodes
+                _rowFlags(j) = CountryLookup.DesignSections(j).Stages(0).UseMultipleCodes
             Next
         Catch ex As Exception
 
         End Try
         Try
 
-            Update_DGR_UserDSnew(DesignSectionGrid, Project3D.DesignSections, _rows, True)
+            Update_DGR_UserDSnew(DesignSectionGrid, CountryLookup.Project3D.DesignSections, _rows, True)
             Dim qs_count As Double = _rows.Count - 1
             For j As Integer = 0 To g
-                If Project3D.DesignSections(j).Stages(0).UseMultipleCodes Then
+                If CountryLookup.Project3D.DesignSections(j).Stages(0).UseMultipleCodes Then
                     DesignSectionGrid.Item(0, j).Value = 1
                 Else
-                    If Project3D.DesignSections(j).Stages(0).MultCode.Count > 0 Then
-                        Dim codeIndex As Integer = Project3D.DesignSections(j).Stages(0).MultCode(0).CodeIndex
+                    If CountryLookup.Project3D.DesignSections(j).Stages(0).MultCode.Count > 0 Then
+                        Dim codeIndex As Integer = CountryLookup.Project3D.DesignSections(j).Stages(0).MultCode(0).CodeIndex
                         codeIndex = Math.Min(Math.Max(codeIndex, 0), qs_count)
                         DesignSectionGrid.Item(1, j).Value = CodeTypeColumn.Items(codeIndex).ToString
                     Else
@@ -76,7 +76,7 @@ Partial Public Class FRM_SoilCodeSummary
         ShowDialog()
         If _confirmed Then
             Try
-                GetValuesForm(DesignSections)
+                GetValuesForm(CountryLookup.DesignSections)
             Catch ex As Exception
             End Try
         End If
@@ -93,7 +93,7 @@ Partial Public Class FRM_SoilCodeSummary
         Dim a(,) As String
         Dim d As Integer
         Try
-            GenerateSoilCodeTableAllDesignSections(DS_, a, True, _codeIndexes, _caseIndexes, _depthIndices, _caseIndexMap)
+            SummaryTableBuilder.GenerateSoilCodeTableAllDesignSections(DS_, a, True, _codeIndexes, _caseIndexes, _depthIndices, _caseIndexMap)
             Try
                 Dim mx2 As Integer = a.GetUpperBound(1)
                 d = a.GetUpperBound(0)

@@ -44,36 +44,36 @@ Partial Public Class FRM_StructuralMaterials
         Catch ex As Exception
 
         End Try
-        Dim ub = Project3D.Concrete.GetUpperBound(0)
+        Dim ub = CountryLookup.Project3D.Concrete.GetUpperBound(0)
         ReDim _concreteMaterials(ub)
         ReDim _concreteIndices(ub)
         For ia = 0 To ub
-            Copy_Material(Project3D.Concrete(ia), _concreteMaterials(ia))
+            Copy_Material(CountryLookup.Project3D.Concrete(ia), _concreteMaterials(ia))
             _concreteIndices(ia) = ia
         Next
 
-        ub = Project3D.Steel.GetUpperBound(0)
+        ub = CountryLookup.Project3D.Steel.GetUpperBound(0)
         ReDim _steelMaterials(ub)
         ReDim _steelIndices(ub)
         For ia = 0 To ub
-            Copy_Material(Project3D.Steel(ia), _steelMaterials(ia))
+            Copy_Material(CountryLookup.Project3D.Steel(ia), _steelMaterials(ia))
             _steelIndices(ia) = ia
         Next
 
-        ub = Project3D.RebarSteel.GetUpperBound(0)
+        ub = CountryLookup.Project3D.RebarSteel.GetUpperBound(0)
         ReDim _rebarMaterials(ub)
         ReDim _rebarIndices(ub)
         For ia = 0 To ub
-            Copy_Material(Project3D.RebarSteel(ia), _rebarMaterials(ia))
+            Copy_Material(CountryLookup.Project3D.RebarSteel(ia), _rebarMaterials(ia))
             _rebarIndices(ia) = ia
         Next
 
         Try
-            ub = Project3D.Wood.GetUpperBound(0)
+            ub = CountryLookup.Project3D.Wood.GetUpperBound(0)
             ReDim _secondaryMaterials(ub)
             ReDim _resultIndexes(ub)
             For ia = 0 To ub
-                Copy_Material(Project3D.Wood(ia), _secondaryMaterials(ia))
+                Copy_Material(CountryLookup.Project3D.Wood(ia), _secondaryMaterials(ia))
                 _resultIndexes(ia) = ia
             Next
         Catch ex As Exception
@@ -81,24 +81,24 @@ Partial Public Class FRM_StructuralMaterials
         End Try
 
         Try
-            ub = Project3D.GFRP_Wood.GetUpperBound(0)
+            ub = CountryLookup.Project3D.GFRP_Wood.GetUpperBound(0)
             ReDim _otherMaterials(ub)
             ReDim _otherIndices(ub)
             For ia = 0 To ub
-                Copy_Material(Project3D.GFRP_Wood(ia), _otherMaterials(ia))
+                Copy_Material(CountryLookup.Project3D.GFRP_Wood(ia), _otherMaterials(ia))
                 _otherIndices(ia) = ia
             Next
         Catch ex As Exception
 
         End Try
-        GfrpDescriptionColumn.HeaderText &= GetWords(HeaderTitels, 647) & GeneralInfo().Finish & ")"
+        GfrpDescriptionColumn.HeaderText &= GetWords(HeaderTitels, 647) & CountryLookup.GeneralInfo().Finish & ")"
 
-        GfrpMaterialColumn.HeaderText &= GetWords(HeaderTitels, 647) & GeneralInfo().Solvent & ")"
+        GfrpMaterialColumn.HeaderText &= GetWords(HeaderTitels, 647) & CountryLookup.GeneralInfo().Solvent & ")"
 
 
-        GfrpMaterialLabel.Text = GeneralInfo().Solvent
+        GfrpMaterialLabel.Text = CountryLookup.GeneralInfo().Solvent
 
-        MaterialLibrary.Laminate.CopyList(Project3D.GFRP_Materials, _gfrpMaterials)
+        MaterialLibrary.Laminate.CopyList(CountryLookup.Project3D.GFRP_Materials, _gfrpMaterials)
         Try
             For kk = 0 To _gfrpMaterials.Count - 1
                 _gfrpIndices.Add(kk)
@@ -116,7 +116,7 @@ Partial Public Class FRM_StructuralMaterials
         Update_LST_Mat(SecondaryList, _secondaryMaterials)
         Update_LST_Mat(OtherList, _otherMaterials)
         Update_LST_GFRP_Mat(GfrpList, _gfrpMaterials)
-        UpdateMyUnits(GeneralInfo)
+        UpdateMyUnits(CountryLookup.GeneralInfo)
         Try
 
             MainTabs.SelectedIndex = nPage1
@@ -179,7 +179,7 @@ Partial Public Class FRM_StructuralMaterials
 
         If GetVals = True Then
             GetMatVals()
-            ResetALLDesignSections(DesignSections)
+            SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections)
 
         End If
 

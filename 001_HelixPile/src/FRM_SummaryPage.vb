@@ -29,16 +29,16 @@ Partial Public Class FRM_SummaryPage
 
         Dim idx As Integer
         Try
-            For idx = 1 To DesignSections.GetUpperBound(0)
+            For idx = 1 To CountryLookup.DesignSections.GetUpperBound(0)
                 SectionSelector.Items.Add(idx & _
                                 " - " & _
-                                DesignSections(idx).Name)
+                                CountryLookup.DesignSections(idx).Name)
             Next
         Catch ex As Exception
 
         End Try
 
-        UpdateCBXforFootingsAndPiles(DesignSections(Me._designSectionIndex))
+        UpdateCBXforFootingsAndPiles(CountryLookup.DesignSections(Me._designSectionIndex))
 
         _tabPages(1) = SummaryTab
         _tabPages(0) = CurrentTab

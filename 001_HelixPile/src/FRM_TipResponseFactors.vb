@@ -7,23 +7,23 @@ Public Class FRM_TipResponseFactors
         ' This call is required by the designer.
         InitializeComponent()
 
-        Dim DSindex As Integer = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, DSnumber)
+        Dim DSindex As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, DSnumber)
 
-        updateFRM(Project3D.DesignSections(DSindex).Stages(Stagenumber).GeneralInfo)
+        updateFRM(CountryLookup.Project3D.DesignSections(DSindex).Stages(Stagenumber).GeneralInfo)
 
 
         Me.ShowDialog()
 
         If getVALS Then
             If AllStagesCheckBox.Checked Then
-                For Each St As StageSettings In Project3D.DesignSections(DSindex).Stages
+                For Each St As StageSettings In CountryLookup.Project3D.DesignSections(DSindex).Stages
                     getFRM(St.GeneralInfo)
                 Next
             Else
-                getFRM(Project3D.DesignSections(DSindex).Stages(Stagenumber).GeneralInfo)
+                getFRM(CountryLookup.Project3D.DesignSections(DSindex).Stages(Stagenumber).GeneralInfo)
             End If
             If AllSectionsCheckBox.Checked Then
-                For Each DS As DesignSection In Project3D.DesignSections
+                For Each DS As SummaryTableBuilder.DesignSection In CountryLookup.Project3D.DesignSections
                     For Each St As StageSettings In DS.Stages
                         getFRM(St.GeneralInfo)
                     Next

@@ -42,7 +42,7 @@ Public Class FRM_TorqueProfiles
                 CodeTables.TorqueFactorProfiles = Nothing
                 RecNums = Nothing
             End If
-            Dim DS() As DesignSection = ModelInfo.DesignSections()
+            Dim DS() As SummaryTableBuilder.DesignSection = ModelInfo.DesignSections()
             ExamineDSforTPROFILE(DS, RecNums)
         End If
     End Sub

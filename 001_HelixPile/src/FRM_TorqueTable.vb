@@ -7,10 +7,10 @@ Public Class FRM_TorqueTable
         InitializeComponent()
 
         Dim strTable(,) As String
-        If DesignSections(nDES).IsCalculated Then
-            If DesignSections(nDES).u(1).b.bt Then
-                Call DesignSections(nDES).u(1).b.GenerateTorqueInstallationTable(strTable)
-                GenerateGridFromString(TorqueGrid, strTable, False, False)
+        If CountryLookup.DesignSections(nDES).IsCalculated Then
+            If CountryLookup.DesignSections(nDES).u(1).b.bt Then
+                Call CountryLookup.DesignSections(nDES).u(1).b.GenerateTorqueInstallationTable(strTable)
+                SummaryTableBuilder.GenerateGridFromString(TorqueGrid, strTable, False, False)
             End If
         End If
 

@@ -22,7 +22,7 @@ Partial Public Class FRM_WaveOptions
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
         InitFormLocale(Me)
-        UpdateUnits(GeneralInfo)
+        UpdateUnits(CountryLookup.GeneralInfo)
         UpdateFRM(o)
 
         ShowDialog()
@@ -47,19 +47,19 @@ Partial Public Class FRM_WaveOptions
         ' Add any initialization after the InitializeComponent() call.
         InitFormLocale(Me)
 
-        iDS = GetMyDSparent(DesignSections, nDES1)
+        iDS = GetMyDSparent(MOD_3D_Project.DesignSections, nDES1)
 
-        UpdateUnits(GeneralInfo)
+        UpdateUnits(CountryLookup.GeneralInfo)
 
         'need to specifically update the stage combo box for the local selection. 
-        StageListHelpers.UpdateStageListComboBox(DesignSections(iDS).Walls(NumericConstants.GetInt(1)), ComboBox04)
-        StageListHelpers.UpdateStageListComboBox(DesignSections(iDS).Walls(NumericConstants.GetInt(1)), ComboBox06)
-        StageListHelpers.UpdateStageListComboBox(DesignSections(iDS).Walls(NumericConstants.GetInt(1)), ComboBox05)
+        StageListHelpers.UpdateStageListComboBox(CountryLookup.DesignSections(iDS).Walls(NumericConstants.GetInt(1)), ComboBox04)
+        StageListHelpers.UpdateStageListComboBox(CountryLookup.DesignSections(iDS).Walls(NumericConstants.GetInt(1)), ComboBox06)
+        StageListHelpers.UpdateStageListComboBox(CountryLookup.DesignSections(iDS).Walls(NumericConstants.GetInt(1)), ComboBox05)
 
         Dim nBlocks As Integer = System.Math.Max(NumericConstants.GetInt(1), Windex)
 
 
-        UpdateFRM(DesignSections(iDS).Stages(iST).WaveAnalysisOptions)
+        UpdateFRM(CountryLookup.DesignSections(iDS).Stages(iST).WaveAnalysisOptions)
 
         'set the combo box
         StageComboBox.Items.Add(StringResources.Decode("", 58481))
@@ -76,7 +76,7 @@ Partial Public Class FRM_WaveOptions
 
             Dim i As Integer = StageComboBox.SelectedIndex - NumericConstants.GetInt(0)
 
-            GetForm(DesignSections(iDS), i)
+            GetForm(CountryLookup.DesignSections(iDS), i)
 
         End If
 
@@ -139,7 +139,7 @@ Partial Public Class FRM_WaveOptions
 
         CrTextBox.Text = CStr(a.Cr)
 
-        WaveAnalysisSettings.PopulateOverTopComboBox(EuroTopEquationComboBox)
+        WaveAnalysisModule.WaveAnalysisSettings.PopulateOverTopComboBox(EuroTopEquationComboBox)
 
         EuroTopEquationComboBox.SelectedIndex = a.EuroTopEquation
 

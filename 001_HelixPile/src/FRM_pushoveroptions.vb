@@ -8,7 +8,7 @@ Public Class FRM_pushoveroptions
         Me.sectionIndex = Nd
         Me.ist = ist
         ' Add any initialization after the InitializeComponent() call.
-        UpdateDXgrid(DesignSections(Nd).Stages(ist).d.cc, Me.ValuesGrid)
+        UpdateDXgrid(CountryLookup.DesignSections(Nd).Stages(ist).d.cc, Me.ValuesGrid)
 
         Me.ValuesGrid.AllowUserToAddRows = True
         Me.ValuesGrid.AllowUserToDeleteRows = True
@@ -47,12 +47,12 @@ Public Class FRM_pushoveroptions
             values(0, Ii + 1) = Ii
             values(1, Ii + 1) = a.DX(Ii)
         Next
-        Call GenerateGridFromString(B, values, False)
+        Call SummaryTableBuilder.GenerateGridFromString(B, values, False)
 
     End Sub
 
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles OkButton.Click
-        Call GetDXgrid(DesignSections(sectionIndex).Stages(ist).d.cc, ValuesGrid)
+        Call GetDXgrid(CountryLookup.DesignSections(sectionIndex).Stages(ist).d.cc, ValuesGrid)
         Me.Close()
     End Sub
 

@@ -236,7 +236,7 @@ Partial Module MOD_Footings
             sv1 = CIRIA_Pn_Footing_Svo(Pi1, LfootPerpDistance, Beffect, PL1, PL2, sl1.FR)
 
             If LF <> 1.0 Then sv1 = sv1 * LF
-            Call Y_Surface(MyW.x, ST)
+            Call ModMain.Y_Surface(MyW.x, ST)
             Dim ELtop1 As Double
             Dim ELbot1 As Double
             ELtop1 = z - PL1
@@ -370,7 +370,7 @@ Partial Module MOD_Footings
 
         Public Function CIRIA_Pn_Footing(ByRef qL As Double, ByRef x1 As Double, ByRef z1 As Double, ByRef a1 As Double, ByRef cd1 As Double, ByRef FRrad As Double) As Double
             Dim K As Double
-            K = Rankine_Ka(FRrad, True)
+            K = MODsoils.Rankine_Ka(FRrad, True)
             ' x1 is the distance to the footing and z1 receives the effective width. With K = 1/3,
             ' q = 100 and x1/z1 = 1 this gives 44.44 / 3.111 = 14.29. a1 and cd1 do not enter the
             ' result.
@@ -379,7 +379,7 @@ Partial Module MOD_Footings
         Public Function CIRIA_Pn_Footing_Svo(ByRef qL As Double, ByRef x1 As Double, ByRef z1 As Double, ByRef a1 As Double, ByRef cd1 As Double, ByRef FRrad As Double) As Double
             Dim K As Double
             CIRIA_Pn_Footing_Svo = CIRIA_Pn_Footing(qL, x1, z1, a1, cd1, FRrad)
-            K = Rankine_Ka(FRrad, True)
+            K = MODsoils.Rankine_Ka(FRrad, True)
             ' Dividing by K turns the lateral pressure into an equivalent vertical stress. In the
             ' example above, 14.29 / (1/3) = 42.86.
             CIRIA_Pn_Footing_Svo = CIRIA_Pn_Footing_Svo / K
@@ -488,10 +488,10 @@ Partial Module MOD_Footings
             Dim ISCOMPOSITE As Boolean
             Dim Sect1 As New ConcreteSection(1)
             Dim MyH As Integer = Me.MyPile.MyPile.Li(0).NonHelicalIndex
-            Call MOD_ConcreteSections.CopySections(NonHelicalSections(MyH).getConcreteSection, Sect1)
+            Call MOD_ConcreteSections.CopySections(ModMain.NonHelicalSections(MyH).getConcreteSection, Sect1)
             ' Section type 7 is treated as composite.
             If (Sect1.Type = 7) Then ISCOMPOSITE = True
-            Me.DET.SetFromConcreteSection(Sect1, 0, True, ISCOMPOSITE, False, 0, False, 0, Concrete, RebarSteel, Project3D.GeneralInfo)
+            Me.DET.SetFromConcreteSection(Sect1, 0, True, ISCOMPOSITE, False, 0, False, 0, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
         End Sub
 
         Public Sub Draw(ByRef g As Drawing.Graphics, ByRef MyG As GraphSetting, MyN As Integer, Xo As Double, Yo As Double, ByRef MyI As ProjectInformation, Optional ByVal FootingTHETA As Double = 0.0)
@@ -514,20 +514,20 @@ Partial Module MOD_Footings
             ' plan keeps its proportions.
             Dim Y1 As Integer = Yo + (MyG.Ymax - MyPileY) * MyG.ScaleX
             If Me.MyPile.MyPile.IsHelical Then
-                Call Me.MyPile.MyPile.DrawPlanHelicalPile(g, MyN, Xo, Yo, MyG, MyI, HelicalAnchors(Me.MyPile.MyPile.Index), MyPileX, MyPileY, R1, MyPile.MyPile.DetectPathPlan)
+                Call Me.MyPile.MyPile.DrawPlanHelicalPile(g, MyN, Xo, Yo, MyG, MyI, ModMain.HelicalAnchors(Me.MyPile.MyPile.Index), MyPileX, MyPileY, R1, MyPile.MyPile.DetectPathPlan)
             Else
                 'get a detailed section
                 Dim CSP1 As New ConcreteSection(1)
                 Dim cc As Integer = Me.MyPile.MyPile.Li(0).NonHelicalIndex
-                Call MOD_ConcreteSections.CopySections(NonHelicalSections(cc).getConcreteSection, CSP1)
+                Call MOD_ConcreteSections.CopySections(ModMain.NonHelicalSections(cc).getConcreteSection, CSP1)
                 DET.GRP = New Drawing2D.GraphicsPath
-                Call DET.SetFromConcreteSection(CSP1, 0.0, True, False, True, 0, CSP1.IsBeam, 1, Concrete, RebarSteel, Project3D.GeneralInfo)
+                Call DET.SetFromConcreteSection(CSP1, 0.0, True, False, True, 0, CSP1.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
                 ' The outline and rebars take the same angle in radians, 90 deg - R1; the steel
                 ' beams receive R1 in degrees.
                 Call DET.DrawRotatedPlan(g, Xo, Yo, MyG.ScaleX, MyI.ConvDX, RAD(90 - localROT - FootingTHETA), MyG, MyPileX, MyPileY, DET.GRP)
                 Call DET.DrawPositionedRebarsRotated(g, DET.MyRB, False, x1, Y1, MyG.ScaleX, SCALE, -R1 * Math.PI / 180 + Math.PI / 2, Color.Black)
 
-                Call DET.DrawPositionedSteelBeamsRotated(g, CSP1.SteelBMS, False, x1, Y1, MyG.ScaleX, SCALE, R1, Project3D.GeneralInfo)
+                Call DET.DrawPositionedSteelBeamsRotated(g, CSP1.SteelBMS, False, x1, Y1, MyG.ScaleX, SCALE, R1, MOD_3D_Project.Project3D.GeneralInfo)
             End If
             If Me.UseHeaderPlate Then
                 ' The header plate is drawn only when it is enabled and has a positive width.
@@ -535,7 +535,7 @@ Partial Module MOD_Footings
                     Dim NODES As List(Of Node3D) = ReturnHeaderPlateCoordinatePath(MyI, True, FootingTHETA)
                     Dim PN As New Pen(Brushes.Black)
                     PN.DashStyle = Drawing2D.DashStyle.Dash
-                    Call DrawClosedNodePathPlan(NODES, g, Xo, Yo, MyG, PN)
+                    Call MOD_Draw2DPlan.DrawClosedNodePathPlan(NODES, g, Xo, Yo, MyG, PN)
                 End If
 
             End If

@@ -10,8 +10,8 @@ Partial Friend Class FootingDesignForm
 
     Private Sub UpdateMyForm(ByVal thisFooting As FootingModule.Footing, ByVal loadIndex As Integer)
 
-        thisFooting.RebarMatIndex = Math.Min(thisFooting.RebarMatIndex, Project3D.RebarSteel.GetUpperBound(BinaryResources.GetInt(1)))
-        thisFooting.ConcMatIndex = Math.Min(thisFooting.ConcMatIndex, Project3D.Concrete.GetUpperBound(BinaryResources.GetInt(1)))
+        thisFooting.RebarMatIndex = Math.Min(thisFooting.RebarMatIndex, CountryLookup.Project3D.RebarSteel.GetUpperBound(BinaryResources.GetInt(1)))
+        thisFooting.ConcMatIndex = Math.Min(thisFooting.ConcMatIndex, CountryLookup.Project3D.Concrete.GetUpperBound(BinaryResources.GetInt(1)))
         Try : Me.NameTextBox.Text = thisFooting.Name : Catch ex As Exception : Me.NameTextBox.Text = "" : End Try
         Me.XTextBox.Text = thisFooting.CenterX
         Me.YTextBox.Text = thisFooting.CenterY
@@ -43,7 +43,7 @@ Partial Friend Class FootingDesignForm
         Me.AuxCheckBox.Checked = thisFooting.IgnorePileCapWeight
         Me.HiddenCheck.Checked = thisFooting.RigidPerimeterConnection
         Me.MaterialTypeBox.SelectedIndex = thisFooting.MaterialType
-        thisFooting.SteelMatIndex = Math.Min(thisFooting.SteelMatIndex, Project3D.Steel.GetUpperBound(BinaryResources.GetInt(1)))
+        thisFooting.SteelMatIndex = Math.Min(thisFooting.SteelMatIndex, CountryLookup.Project3D.Steel.GetUpperBound(BinaryResources.GetInt(1)))
         Me.GradeComboBox.SelectedIndex = thisFooting.SteelMatIndex
         If thisFooting.IsSurface Then
             Me.ZTextBox.Enabled = BinaryResources.GetInt(1)
@@ -74,7 +74,7 @@ Partial Friend Class FootingDesignForm
         End If
 
 
-        Me.MaxStagesTextBox.Text = DesignSections(SectionIndex).GetNumberOfStages()
+        Me.MaxStagesTextBox.Text = CountryLookup.DesignSections(SectionIndex).GetNumberOfStages()
 
         Me.ThetaTextBox.Text = thisFooting.THETA
         Me.AutoSizeCheckBox.Checked = thisFooting.PilesAreFixed
@@ -116,15 +116,15 @@ Partial Friend Class FootingDesignForm
         Me.BarSizeComboBox.SelectedIndex = thisFooting.RebarMatIndex
         Me.SelectAllCheckBox.Checked = thisFooting.TreatAsSlab
 
-        If DesignSections(SelectedLoadCase).IsCalculated Then
-            If DesignSections(SelectedLoadCase).ModelType = 0 Then
+        If CountryLookup.DesignSections(SelectedLoadCase).IsCalculated Then
+            If CountryLookup.DesignSections(SelectedLoadCase).ModelType = 0 Then
                 If Not IsNothing(thisFooting.PileSprings) Then
                     If thisFooting.PileSprings.Count > BinaryResources.GetInt(1) Then
                         UpdateCorrelationControlPYlateral(thisFooting.PileSprings(loadIndex), Me.CorrelationPicker, loadIndex, Me.PlainDataGrid)
                     End If
                 End If
-            ElseIf DesignSections(SelectedLoadCase).ModelType = BinaryResources.GetInt(0) Then
-                If Not IsNothing(DesignSections(SelectedLoadCase).FemModel) Then
+            ElseIf CountryLookup.DesignSections(SelectedLoadCase).ModelType = BinaryResources.GetInt(0) Then
+                If Not IsNothing(CountryLookup.DesignSections(SelectedLoadCase).FemModel) Then
                 End If
             End If
         End If
@@ -203,7 +203,7 @@ Partial Friend Class FootingDesignForm
 
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
         GetVals = BinaryResources.GetInt(0)
-        ResetALLDesignSections(DesignSections())
+        SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections())
         Me.Hide()
     End Sub
 
@@ -292,7 +292,7 @@ Partial Friend Class FootingDesignForm
         thisFooting.IsActive(loadindex) = Me.EnableOptionCheckBox.Checked
         If (Me.SurfaceCheckBox.Checked) Then
             thisFooting.IsSurface = BinaryResources.GetInt(0)
-            thisFooting.BaseElevation = Y_SurfaceGeneral(BinaryResources.GetInt(1), thisFooting.CenterX, DesignSections(SectionIndex))
+            thisFooting.BaseElevation = SurfaceCalculations.Y_SurfaceGeneral(BinaryResources.GetInt(1), thisFooting.CenterX, CountryLookup.DesignSections(SectionIndex))
         Else
             thisFooting.IsSurface = BinaryResources.GetInt(1)
             thisFooting.BaseElevation = Me.ZTextBox.Text
@@ -325,11 +325,11 @@ Partial Friend Class FootingDesignForm
                 Me._footing.Piles(i).Copy(tempP)
                 thisFooting.Piles.Add(tempP)
                 If thisFooting.Piles(i).Element.IsHelical Then
-                    thisFooting.Piles(i).Element.Pile.GeneratePlatePositions(BinaryResources.GetInt(0), Project3D.HelicalOptions)
+                    thisFooting.Piles(i).Element.Pile.GeneratePlatePositions(BinaryResources.GetInt(0), CountryLookup.Project3D.HelicalOptions)
                 End If
             Next
         End If
-        thisFooting.ResetPileXYZ(Project3D)
+        thisFooting.ResetPileXYZ(CountryLookup.Project3D)
 
         thisFooting.MyLoads.Clear()
         If Me._footing.MyLoads.Count > BinaryResources.GetInt(1) Then
@@ -386,7 +386,7 @@ Partial Friend Class FootingDesignForm
 
         thisFooting.SlabDesignData = Me._footing.SlabDesignData.Clone
         If Me.EmbedCheckBox.Checked Then
-            SlabStripModule.SlabStripGenerator.GenerateFootingCapBars(thisFooting, Project3D.GeneralInfo)
+            SlabStripModule.SlabStripGenerator.GenerateFootingCapBars(thisFooting, CountryLookup.Project3D.GeneralInfo)
         Else
             If mesh Then
                 SlabStripModule.SlabStripGenerator.RepositionSlabStripPlacedRebars(thisFooting)
@@ -440,7 +440,7 @@ Partial Friend Class FootingDesignForm
             Dim tempRow = clipRows(i)
             tempstring = Split(tempRow, vbTab)
             If tempstring.Length = BinaryResources.GetInt(2) Then
-                Me._footing.AddPile(DesignSections(SectionIndex), Project3D)
+                Me._footing.AddPile(CountryLookup.DesignSections(SectionIndex), CountryLookup.Project3D)
                 Me._footing.Piles.Last.Element.Pile.Name = tempstring(BinaryResources.GetInt(1))
                 Dim NewxLocal As Double = tempstring(BinaryResources.GetInt(0))
                 Dim NewyLocal As Double = tempstring(BinaryResources.GetInt(3))
@@ -452,14 +452,14 @@ Partial Friend Class FootingDesignForm
                 Me.DetailPanel.Visible = BinaryResources.GetInt(0)
                 Me.AutoSizeCheckBox.Visible = BinaryResources.GetInt(0)
             ElseIf tempstring.Length = BinaryResources.GetInt(16) Then
-                Me._footing.AddPile(DesignSections(SectionIndex), Project3D)
+                Me._footing.AddPile(CountryLookup.DesignSections(SectionIndex), CountryLookup.Project3D)
                 Me._footing.Piles.Last.Element.Pile.Name = tempstring(BinaryResources.GetInt(1))
                 Dim NewxLocal As Double = tempstring(BinaryResources.GetInt(0))
                 Dim NewyLocal As Double = tempstring(BinaryResources.GetInt(3))
                 Me._footing.Piles.Last.localX = NewxLocal
                 Me._footing.Piles.Last.localY = NewyLocal
                 Me._footing.Piles.Last.Element.Pile.Li.Clear()
-                Me._footing.Piles.Last.Element.Pile.Li.Add(New HelixPile.Lsection(tempstring(BinaryResources.GetInt(2)), System.Math.Min(Convert.ToInt32(tempstring(BinaryResources.GetInt(15))) - BinaryResources.GetInt(0), NonHelicalSections.Count - BinaryResources.GetInt(0))))
+                Me._footing.Piles.Last.Element.Pile.Li.Add(New HelixPile.Lsection(tempstring(BinaryResources.GetInt(2)), System.Math.Min(Convert.ToInt32(tempstring(BinaryResources.GetInt(15))) - BinaryResources.GetInt(0), CountryLookup.NonHelicalSections.Count - BinaryResources.GetInt(0))))
                 Me._footing.Piles.Last.Element.Pile.Lfree = BinaryResources.GetDouble(16) * tempstring(BinaryResources.GetInt(2))
                 Me._footing.Piles.Last.Element.Pile.Lfix = BinaryResources.GetDouble(247) * tempstring(BinaryResources.GetInt(2))
                 Me.PilesGrid.Rows.Add()

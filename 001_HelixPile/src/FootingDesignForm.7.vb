@@ -75,7 +75,7 @@ Partial Class FootingDesignForm
     End Sub
 
     Private Sub BTN_RegenDefaultR_Click(sender As Object, e As EventArgs) Handles djb.Click
-        Me._footing.SlabDesignData.SetDefaultPreferredReinforcements(GeneralInfo)
+        Me._footing.SlabDesignData.SetDefaultPreferredReinforcements(CountryLookup.GeneralInfo)
         UpdateSlabStripFormData(Me._footing)
         Exit Sub
     End Sub
@@ -165,10 +165,10 @@ Partial Class FootingDesignForm
         dvg.Item(15, i).Value = strp.Width
         dvg.Item(16, i).Value = strp.IsPileStrip
         Dim rcx As String = ""
-        If strp.Strips.Count > 0 Then rcx = strp.Strips(0).GetReinfDescribeTop(GeneralInfo)
+        If strp.Strips.Count > 0 Then rcx = strp.Strips(0).GetReinfDescribeTop(CountryLookup.GeneralInfo)
         dvg.Item(17, i).Value = rcx
         rcx = ""
-        If strp.Strips.Count > 0 Then rcx = strp.Strips(0).GetReinfDescribebot(GeneralInfo)
+        If strp.Strips.Count > 0 Then rcx = strp.Strips(0).GetReinfDescribebot(CountryLookup.GeneralInfo)
         dvg.Item(18, i).Value = rcx
 
 
@@ -241,7 +241,7 @@ Partial Class FootingDesignForm
         End Try
     End Sub
     Private Sub BTN_REGEN_PLACED_R_Click(sender As Object, e As EventArgs) Handles dkl.Click
-        SlabStripModule.SlabStripGenerator.GenerateFootingCapBars(Me._footing, Project3D.GeneralInfo)
+        SlabStripModule.SlabStripGenerator.GenerateFootingCapBars(Me._footing, CountryLookup.Project3D.GeneralInfo)
         UpdateDVG_SlabStrips(Me.SlabStripGrid, Me._footing)
     End Sub
 

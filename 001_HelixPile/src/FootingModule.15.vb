@@ -462,7 +462,7 @@ Partial Friend Module FootingModule
             Dim XBarV As Double = GetAverage(PtsX)
             Dim Ybarv As Double = GetAverage(Ptsy)
             Scale1 = Math.Min(ScreenNumberC / (bm3.Xmax - bm3.Xmin), ScreenNumberRWOS / (bm3.Ymax - bm3.Ymin))
-            Plan_Scales(bm3, XBarV, Ybarv, Scale1, ScreenNumberC, ScreenNumberRWOS)
+            PlanRenderer2.Plan_Scales(bm3, XBarV, Ybarv, Scale1, ScreenNumberC, ScreenNumberRWOS)
             DrawPlan(g, Color.LightGray, fa1, bm3, 0, 0, Scale1, True, True, CountryLookup.Project3D.GeneralInfo, ReferenceLoadingCheck, LoadGroupIndex, Elev1, FootingSlectedIndex, False, False, False, 0, False, LateralPileDrawing.DrawingSettings.UseMetricUnits)
         End Sub
         Public Sub DrawReportPlanReinforcements(ByRef fa1 As Int32, ByRef g As Graphics, ByRef ScreenNumberC As Int32, ByRef ScreenNumberRWOS As Int32, ByRef Elev1 As SummaryTableBuilder.DesignSection, Optional ByVal ReferenceLoadingCheck As Boolean = False, Optional ByVal LoadGroupIndex As Int32 = 0, Optional ByVal FootingSlectedIndex As Int32 = 0, Optional ByVal Drawbottomrft As Boolean = False, Optional ByVal drawtoprft As Boolean = False, Optional ByVal AC2block1 As Boolean = False, Optional ByVal enablepileselection As Int32 = 0, Optional ByVal pilegrouningFlag As Boolean = False)
@@ -481,7 +481,7 @@ Partial Friend Module FootingModule
             Dim XBarV As Double = GetAverage(PtsX)
             Dim Ybarv As Double = GetAverage(Ptsy)
             Scale1 = Math.Min(ScreenNumberC / (bm3.Xmax - bm3.Xmin), ScreenNumberRWOS / (bm3.Ymax - bm3.Ymin))
-            Plan_Scales(bm3, XBarV, Ybarv, Scale1, ScreenNumberC, ScreenNumberRWOS)
+            PlanRenderer2.Plan_Scales(bm3, XBarV, Ybarv, Scale1, ScreenNumberC, ScreenNumberRWOS)
             DrawPlan(g, Color.LightYellow, fa1, bm3, 0, 0, Scale1, False, True, CountryLookup.Project3D.GeneralInfo, ReferenceLoadingCheck, LoadGroupIndex, Elev1, FootingSlectedIndex, Drawbottomrft, AC2block1, drawtoprft, enablepileselection, pilegrouningFlag, LateralPileDrawing.DrawingSettings.UseMetricUnits)
         End Sub
 

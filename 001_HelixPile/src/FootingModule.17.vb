@@ -24,7 +24,7 @@ Partial Module FootingModule
 
             'start drawing slabstrips
             Dim step1 As Double = BinaryResources.GetDouble(17) 'mm, defines the length of each element in m
-            Dim str As String = GeneralInfo().FootingName & " () " & GeneralInfo().UnitsDisplay
+            Dim str As String = MOD_3D_Project.GeneralInfo().FootingName & " () " & MOD_3D_Project.GeneralInfo().UnitsDisplay
 
 
             'Draw Lines along y axis
@@ -41,11 +41,11 @@ Partial Module FootingModule
                     'Define the slab value
                     Dim yy As Double
 
-                    If DesignSections(SelectedLoadCase).ModelType = 0 Then
+                    If CountryLookup.DesignSections(SelectedLoadCase).ModelType = 0 Then
                         yy = FeSlabs(slabIndex).getM11slabValue(NewXp, YCoordinate, FeSlabs(slabIndex).CentroidZ)
                     Else
                         'FEM Model
-                        yy = DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getM11slabValue(NewXp, YCoordinate, DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
+                        yy = CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getM11slabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
                     End If
 
 
@@ -59,7 +59,7 @@ Partial Module FootingModule
                 If SStripXp.Count > 1 Then
                     Draw_Along_Points(CapDrawing, CapIndex, SStripXp, _
                                         SStripYp, scaler, sectionHeight, iniX, iniY, baseBrush, PenDraw, _
-                                        0.0, str, aDraw, Project3D.GeneralInfo.DrawScaleFactor)
+                                        0.0, str, aDraw, MOD_3D_Project.Project3D.GeneralInfo.DrawScaleFactor)
                 End If
             Next k
         End Sub
@@ -84,7 +84,7 @@ Partial Module FootingModule
 
             'start drawing slabstrips
             Dim step1 As Double = BinaryResources.GetDouble(17) 'mm, defines the length of each element in m
-            Dim str As String = GeneralInfo().FootingName & " () " & GeneralInfo().UnitsDisplay
+            Dim str As String = MOD_3D_Project.GeneralInfo().FootingName & " () " & MOD_3D_Project.GeneralInfo().UnitsDisplay
 
             'Draw Lines along y axis
             For k = 0 To points.Count - 1 Step 3
@@ -100,11 +100,11 @@ Partial Module FootingModule
                     'Define the slab value
                     Dim yy As Double
                     'Check Whether it is FEM Based or Classic
-                    If DesignSections(SelectedLoadCase).ModelType = 0 Then
+                    If CountryLookup.DesignSections(SelectedLoadCase).ModelType = 0 Then
                         yy = FeSlabs(slabIndex).getM22slabValue(NewXp, YCoordinate, FeSlabs(slabIndex).CentroidZ)
                     Else
                         'FEM Model
-                        yy = DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getM22slabValue(NewXp, YCoordinate, DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
+                        yy = CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getM22slabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
                     End If
                     If Not (Double.IsNaN(yy)) Then
                         SStripXp.Add(NewXp)
@@ -116,7 +116,7 @@ Partial Module FootingModule
                 If SStripXp.Count > 1 Then
                     Draw_Along_Points(CapDrawing, CapIndex, SStripXp, _
                                         SStripYp, scaler, sectionHeight, iniX, iniY, baseBrush, PenDraw, _
-                                        0.0, str, aDraw, Project3D.GeneralInfo.DrawScaleFactor)
+                                        0.0, str, aDraw, MOD_3D_Project.Project3D.GeneralInfo.DrawScaleFactor)
                 End If
             Next k
 
@@ -141,7 +141,7 @@ Partial Module FootingModule
 
             'start drawing slabstrips
             Dim step1 As Double = BinaryResources.GetDouble(17) 'mm, defines the length of each element in m
-            Dim str As String = GeneralInfo().settlementunits
+            Dim str As String = MOD_3D_Project.GeneralInfo().settlementunits
 
             'Draw Lines along y axis
             For k = 0 To points.Count - 1 Step 3
@@ -156,11 +156,11 @@ Partial Module FootingModule
                     Dim NewXp As Double = points(k) + j * (points(k + 1) - points(k)) / elements
                     'Define the slab value
                     Dim yy As Double
-                    If DesignSections(SelectedLoadCase).ModelType = 0 Then
+                    If CountryLookup.DesignSections(SelectedLoadCase).ModelType = 0 Then
                         yy = FeSlabs(slabIndex).getUzGslabValue(NewXp, YCoordinate, FeSlabs(slabIndex).CentroidZ)
                     Else
                         'FEM based model
-                        yy = DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getUzGslabValue(NewXp, YCoordinate, DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
+                        yy = CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getUzGslabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
                     End If
                     If Not (Double.IsNaN(yy)) Then
                         SStripXp.Add(NewXp)
@@ -172,7 +172,7 @@ Partial Module FootingModule
                 If SStripXp.Count > 1 Then
                     Draw_Along_Points(CapDrawing, CapIndex, SStripXp, _
                                         SStripYp, scaler, sectionHeight, iniX, iniY, baseBrush, PenDraw, _
-                                        0.0, str, aDraw, Project3D.GeneralInfo.DrawScaleFactor)
+                                        0.0, str, aDraw, MOD_3D_Project.Project3D.GeneralInfo.DrawScaleFactor)
                 End If
             Next k
 
@@ -199,7 +199,7 @@ Partial Module FootingModule
 
             'start drawing slabstrips
             Dim step1 As Double = BinaryResources.GetDouble(17) 'mm, defines the length of each element in m
-            Dim str As String = GeneralInfo().shearunits & " () " & GeneralInfo().UnitsDisplay
+            Dim str As String = MOD_3D_Project.GeneralInfo().shearunits & " () " & MOD_3D_Project.GeneralInfo().UnitsDisplay
 
             'Draw Lines along y axis
             For k = 0 To points.Count - 1 Step 3
@@ -214,10 +214,10 @@ Partial Module FootingModule
                     Dim NewXp As Double = points(k) + j * (points(k + 1) - points(k)) / elements
                     'Define the slab value
                     Dim yy As Double
-                    If DesignSections(SelectedLoadCase).ModelType = 0 Then
+                    If CountryLookup.DesignSections(SelectedLoadCase).ModelType = 0 Then
                         yy = FeSlabs(slabIndex).getQ1slabValue(NewXp, YCoordinate, FeSlabs(slabIndex).CentroidZ)
                     Else
-                        yy = DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getQ1slabValue(NewXp, YCoordinate, DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
+                        yy = CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getQ1slabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
                     End If
                     If Not (Double.IsNaN(yy)) Then
                         SStripXp.Add(NewXp)
@@ -228,7 +228,7 @@ Partial Module FootingModule
                 If SStripXp.Count > 1 Then
                     Draw_Along_Points(CapDrawing, CapIndex, SStripXp, _
                                         SStripYp, scaler, sectionHeight, iniX, iniY, baseBrush, PenDraw, _
-                                        0.0, str, aDraw, Project3D.GeneralInfo.DrawScaleFactor)
+                                        0.0, str, aDraw, MOD_3D_Project.Project3D.GeneralInfo.DrawScaleFactor)
                 End If
             Next k
 
@@ -253,7 +253,7 @@ Partial Module FootingModule
 
             'start drawing slabstrips
             Dim step1 As Double = BinaryResources.GetDouble(17) 'mm, defines the length of each element in m
-            Dim str As String = GeneralInfo().shearunits & " () " & GeneralInfo().UnitsDisplay
+            Dim str As String = MOD_3D_Project.GeneralInfo().shearunits & " () " & MOD_3D_Project.GeneralInfo().UnitsDisplay
 
             'Draw Lines along y axis
             For k = 0 To points.Count - 1 Step 3
@@ -268,10 +268,10 @@ Partial Module FootingModule
                     Dim NewXp As Double = points(k) + j * (points(k + 1) - points(k)) / elements
                     'Define the slab value
                     Dim yy As Double
-                    If DesignSections(SelectedLoadCase).ModelType = 0 Then
+                    If CountryLookup.DesignSections(SelectedLoadCase).ModelType = 0 Then
                         yy = FeSlabs(slabIndex).getQ2slabValue(NewXp, YCoordinate, FeSlabs(slabIndex).CentroidZ)
                     Else
-                        yy = DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getQ2slabValue(NewXp, YCoordinate, DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
+                        yy = CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.getQ2slabValue(NewXp, YCoordinate, CountryLookup.DesignSections(SelectedLoadCase).FEMsection.FEslabs(0).slab.CentroidZ)
                     End If
 
 
@@ -284,7 +284,7 @@ Partial Module FootingModule
                 If SStripXp.Count > 1 Then
                     Draw_Along_Points(CapDrawing, CapIndex, SStripXp, _
                                         SStripYp, scaler, sectionHeight, iniX, iniY, baseBrush, PenDraw, _
-                                        0.0, str, aDraw, Project3D.GeneralInfo.DrawScaleFactor)
+                                        0.0, str, aDraw, MOD_3D_Project.Project3D.GeneralInfo.DrawScaleFactor)
                 End If
             Next k
 
@@ -311,7 +311,7 @@ Partial Module FootingModule
 
             'start drawing slabstrips
             Dim step1 As Double = BinaryResources.GetDouble(17) 'mm, defines the length of each element in m
-            Dim str As String = GeneralInfo().baseunits
+            Dim str As String = MOD_3D_Project.GeneralInfo().baseunits
 
             'Draw Lines along y axis
             For k = 0 To points.Count - 1 Step 3
@@ -337,7 +337,7 @@ Partial Module FootingModule
                 If SStripXp.Count > 1 Then
                     Draw_Along_Points(CapDrawing, CapIndex, SStripXp, _
                                         SStripYp, scaler, sectionHeight, iniX, iniY, baseBrush, PenDraw, _
-                                        0.0, str, aDraw, Project3D.GeneralInfo.DrawScaleFactor)
+                                        0.0, str, aDraw, MOD_3D_Project.Project3D.GeneralInfo.DrawScaleFactor)
                 End If
             Next k
 

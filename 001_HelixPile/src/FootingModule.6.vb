@@ -14,7 +14,7 @@ Partial Module FootingModule
                     ' The texture-coordinate array is enabled only for calculated sections whose
                     ' graphics carry texcoords. It is disabled right after the draw so the state
                     ' does not carry into later draws.
-                    If DesignSections(sectionIndex).IsCalculated And IsNothing(OutlineGraphics(i1).texcoords) = False Then
+                    If CountryLookup.DesignSections(sectionIndex).IsCalculated And IsNothing(OutlineGraphics(i1).texcoords) = False Then
                         GL.EnableClientState(CType(BinaryResources.GetInt(3091), ArrayCap))
                         OutlineGraphics(i1).drawGraphicsOpacity(1)
                         GL.DisableClientState(CType(BinaryResources.GetInt(3091), ArrayCap))
@@ -61,7 +61,7 @@ Partial Module FootingModule
             SectionGraphics.Clear()
             SymbolGraphics.Clear()
             ' The rebar is rebuilt only in this branch, before the section has been calculated.
-            If Not DesignSections(sectionIndex).IsCalculated Then
+            If Not CountryLookup.DesignSections(sectionIndex).IsCalculated Then
                 Dim z As Double = BinaryResources.GetDouble(8)
                 Dim en As Double = (stressY - stressX) * BinaryResources.GetDouble(241)
                 Dim fg As Double = (momentY - momentX) * BinaryResources.GetDouble(241)
@@ -113,7 +113,7 @@ Partial Module FootingModule
             ' Calling it without clearing first duplicates symbols.
             For Each i1 In rebarSet
                 Dim d1 = i1.Rebar
-                GeneralInfo()
+                CountryLookup.GeneralInfo()
                 Dim x1 As New List(Of Double)
                 Dim y1 As New List(Of Double)
                 Dim z1 As New List(Of Double)
@@ -131,7 +131,7 @@ Partial Module FootingModule
             ' OutlineGraphics is cleared on every call but filled only once the section is
             ' calculated, so renderSoilFemGraphics draws nothing before calculation.
             OutlineGraphics.Clear()
-            If DesignSections(sectionIndex).IsCalculated Then
+            If CountryLookup.DesignSections(sectionIndex).IsCalculated Then
 
                 ' GroupFlag selects the deformed soil shape scaled by scaleFactor; otherwise the
                 ' undeformed shape is used.

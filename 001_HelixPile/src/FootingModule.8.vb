@@ -136,21 +136,21 @@ Partial Module FootingModule
                 Ind = Ind + cs.Length + 2
             Next i
             If Ver >= 15.2 Then
-                ElasticityEquation = GetTextToCharNew(Str, Ind, ChrW(13))
+                ElasticityEquation = UnitConversions.GetTextToCharNew(Str, Ind, ChrW(13))
             Else
                 ElasticityEquation = 0
             End If
             If Ver >= 16.0 Then
-                PilesAreFixed = GetTextToCharNew(Str, Ind, ChrW(13))
+                PilesAreFixed = UnitConversions.GetTextToCharNew(Str, Ind, ChrW(13))
             End If
             If Ver >= 17.1 Then
-                MomentM11 = GetTextToCharNew(Str, Ind, ChrW(13))
+                MomentM11 = UnitConversions.GetTextToCharNew(Str, Ind, ChrW(13))
             Else
                 Me.MomentM11 = BinaryResources.GetDouble(450)
             End If
             Piles.Clear()
             If Ver >= 17.4 Then
-                If CInt(GetTextToCharNew(Str, Ind, ChrW(13))) >= 0 Then
+                If CInt(UnitConversions.GetTextToCharNew(Str, Ind, ChrW(13))) >= 0 Then
                     Dim NewIndex As Integer = Ind
                     NewIndex = NewIndex + 3
                     Dim EndIndex As Integer = Str.IndexOf(GeometryHelpers.DaggerSearchText, NewIndex)
@@ -171,7 +171,7 @@ Partial Module FootingModule
                 s.Encoding = New Text.UTF8Encoding()
                 Dim w = XmlWriter.Create(sb, s)
                 w.WriteStartElement("FootingPiles") '20.1
-                w.WriteAttributeString("Version", MyVersion)
+                w.WriteAttributeString("Version", UnitConversions.MyVersion)
                 For i As Integer = 0 To Piles.Count - 1
                     Piles(i).WriteToXML(w)
                 Next

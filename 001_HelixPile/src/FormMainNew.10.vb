@@ -11,31 +11,31 @@ Partial Public Class FormMainNew
         Dim mySectionParent As Integer  'needed because no Support exist on this Settlement Section
         Dim DSFpendingID As Integer  'CutSection Pending Footing Index
         DSFpendingID = nSectionCur
-        myStage = Project3D.DesignSections(nSectionCur).MDSstage
-        mySectionParent = GetMyDSparent(Project3D.DesignSections, DSFpendingID)
+        myStage = MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage
+        mySectionParent = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, DSFpendingID)
         If mySectionParent < 0 Then
             mySectionParent = nSectionCur
         End If
-        If Project3D.DesignSections(nSectionCur).IsCalculated Then
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).IsCalculated Then
             mySectionParent = nSectionCur
         End If
         Dim showStagedFooting As Boolean = False
         '-------------detect if mouse pointer is over an StagePoint
-        si = DetectStagePointL(Project3D.DesignSections(mySectionParent).Stages(myStage), MouseX, MouseY, Project3D.DesignSections(mySectionParent))
+        si = ProfileHitDetector.DetectStagePointL(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Stages(myStage), MouseX, MouseY, MOD_3D_Project.Project3D.DesignSections(mySectionParent))
         If si >= 0 Then
             strToolTipAxialCapacity = "StagePoint: " & si
         Else '---------------detect if mouse pointer is over a support
-            If Project3D.DesignSections(mySectionParent).DeepFNDanalysisMode = 0 Then
-                If Project3D.DesignSections(mySectionParent).Stages(myStage).IsCalculated Then
-                    si = DetectSupport(Project3D.DesignSections(mySectionParent), Project3D.DesignSections(nSectionCur).DrawScale, MouseX, MouseY)
+            If MOD_3D_Project.Project3D.DesignSections(mySectionParent).DeepFNDanalysisMode = 0 Then
+                If MOD_3D_Project.Project3D.DesignSections(mySectionParent).Stages(myStage).IsCalculated Then
+                    si = ProfileHitDetector.DetectSupport(MOD_3D_Project.Project3D.DesignSections(mySectionParent), MOD_3D_Project.Project3D.DesignSections(nSectionCur).DrawScale, MouseX, MouseY)
                     If si >= 0 Then
                         HasToolTip = 1
                         strToolTipAxialCapacity = "Boring no: " & si & ControlChars.NewLine & strToolTipAxialCapacity
-                        If Project3D.DesignSections(mySectionParent).Borings(si).IsActive(myStage) Then
+                        If MOD_3D_Project.Project3D.DesignSections(mySectionParent).Borings(si).IsActive(myStage) Then
                             Try
-                                strToolTipAxialCapacity &= "Axial Load: " & Math.Round(Project3D.DesignSections(mySectionParent).Borings(si).Results.Fx(myStage), 1) & GeneralInfo.DefaultLoadUnit & ControlChars.NewLine
-                                strToolTipAxialCapacity &= "Axial Capacity: " & Math.Round(Project3D.DesignSections(mySectionParent).Borings(si).Results.PallGEO(myStage), 1) & GeneralInfo.DefaultLoadUnit & "   /   " & Math.Round(Project3D.DesignSections(mySectionParent).Borings(si).Results.PallSTR(myStage), 1) & GeneralInfo.DefaultLoadUnit & ControlChars.NewLine
-                                strToolTipAxialCapacity &= "Stress Ratio: " & Math.Round(Project3D.DesignSections(mySectionParent).Borings(si).Results.StressCheck(myStage), 2)
+                                strToolTipAxialCapacity &= "Axial Load: " & Math.Round(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Borings(si).Results.Fx(myStage), 1) & MOD_3D_Project.GeneralInfo.DefaultLoadUnit & ControlChars.NewLine
+                                strToolTipAxialCapacity &= "Axial Capacity: " & Math.Round(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Borings(si).Results.PallGEO(myStage), 1) & MOD_3D_Project.GeneralInfo.DefaultLoadUnit & "   /   " & Math.Round(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Borings(si).Results.PallSTR(myStage), 1) & MOD_3D_Project.GeneralInfo.DefaultLoadUnit & ControlChars.NewLine
+                                strToolTipAxialCapacity &= "Stress Ratio: " & Math.Round(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Borings(si).Results.StressCheck(myStage), 2)
                             Catch ex As Exception
                             End Try
                         Else
@@ -52,24 +52,24 @@ Partial Public Class FormMainNew
                     End If
                 Else
                     '---------------detect if mouse pointer is over a support
-                    si = DetectSupport(Project3D.DesignSections(mySectionParent), Project3D.DesignSections(nSectionCur).DrawScale, MouseX, MouseY)
+                    si = ProfileHitDetector.DetectSupport(MOD_3D_Project.Project3D.DesignSections(mySectionParent), MOD_3D_Project.Project3D.DesignSections(nSectionCur).DrawScale, MouseX, MouseY)
                     If HelicalPending And HelicalEnabled Then
                         Dim frm As New FRM_HelicalPileSupport(si, myStage, nSectionCur, showStagedFooting)
                         HelicalPending = False
                     End If
                 End If
-            ElseIf Project3D.DesignSections(mySectionParent).DeepFNDanalysisMode = 1 Then
+            ElseIf MOD_3D_Project.Project3D.DesignSections(mySectionParent).DeepFNDanalysisMode = 1 Then
                 '---------------------be sure mouse pointer is not over a PileCap argument
-                si = DetectPileCapPixel(Project3D.DesignSections(mySectionParent).Footings, AnchorPoint.X, AnchorPoint.Y, showStagedFooting)
+                si = PathDetection.DetectPileCapPixel(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Footings, AnchorPoint.X, AnchorPoint.Y, showStagedFooting)
                 If si >= 0 Then
-                    strToolTipAxialCapacity = "PileCap no: " & si & "; Footing name: " & Project3D.DesignSections(mySectionParent).Footings(si).Name
+                    strToolTipAxialCapacity = "PileCap no: " & si & "; Footing name: " & MOD_3D_Project.Project3D.DesignSections(mySectionParent).Footings(si).Name
                     HasToolTip = 1
                 End If
                 Try
                     Dim PilePC As Integer = -1
-                    PilePC = DetectPileCapandFootingPilePixel(Project3D.DesignSections(mySectionParent).Footings, AnchorPoint.X, AnchorPoint.Y, showStagedFooting, si)
+                    PilePC = PathDetection.DetectPileCapandFootingPilePixel(MOD_3D_Project.Project3D.DesignSections(mySectionParent).Footings, AnchorPoint.X, AnchorPoint.Y, showStagedFooting, si)
                     If PilePC >= 0 And si >= 0 Then
-                        strToolTipAxialCapacity = "Footing name: " & Project3D.DesignSections(mySectionParent).Footings(PilePC).Name & "; Boring name: " & Project3D.DesignSections(mySectionParent).Footings(PilePC).Piles(si).Renderer.Pile.Name
+                        strToolTipAxialCapacity = "Footing name: " & MOD_3D_Project.Project3D.DesignSections(mySectionParent).Footings(PilePC).Name & "; Boring name: " & MOD_3D_Project.Project3D.DesignSections(mySectionParent).Footings(PilePC).Piles(si).Renderer.Pile.Name
                         HasToolTip = 1
                     End If
                 Catch ex As Exception
@@ -96,10 +96,10 @@ Partial Public Class FormMainNew
     '***********************************
     Private Sub ActivateSupport_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateSupportItem.Click
         '---------------------------------------------cSupport, activate for this stage
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         AppState.IsCalculated = False
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -110,10 +110,10 @@ Partial Public Class FormMainNew
     '***********************************
     Private Sub DeactivateSupport_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateSupportItem.Click
         '---------------------------------------------cSupport, deactivate for this stage
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         AppState.IsCalculated = False
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -121,10 +121,10 @@ Partial Public Class FormMainNew
     End Sub
     Private Sub ActivateFromStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateFromStageItem.Click
         '---------------------------------------------cSupport, activate for all stages >= this stage
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         AppState.IsCalculated = False
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -132,10 +132,10 @@ Partial Public Class FormMainNew
     End Sub
     Private Sub DeactivateFromStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateFromStageItem.Click
         '---------------------------------------------cSupport, deactivate for all stages >= this stage
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         AppState.IsCalculated = False
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -144,10 +144,10 @@ Partial Public Class FormMainNew
     '***************************************
     Private Sub ActivateBeforeStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateBeforeStageItem.Click
         '---------------------------------------------cSupport, activate for all stages <= this stage
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
         AppState.IsCalculated = False
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -155,9 +155,9 @@ Partial Public Class FormMainNew
     End Sub
     Private Sub DeactivateBeforeStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateBeforeStageItem.Click
         '---------------------------------------------cSupport, deactivate for all stages <= this stage
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, 0, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
         Me.ParentForm.Invalidate()
@@ -166,11 +166,11 @@ Partial Public Class FormMainNew
     '***************************************
     Private Sub ActivateAllStages_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateAllStagesItem.Click
         '---------------------------------------------cSupport, Activate All Stages
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
-            Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+            MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             AppState.IsCalculated = False
-            ExamineAllLinks(oMySection, Project3D.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         End If
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -179,11 +179,11 @@ Partial Public Class FormMainNew
     End Sub
     Private Sub DeactivateAllStages_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateAllStagesItem.Click
         '--------------------------------------------cSupport, Deactivate All Stages
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
-            Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, 0, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+            MOD_3D_Project.Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             AppState.IsCalculated = False
-            ExamineAllLinks(oMySection, Project3D.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         End If
         b_EsistonoMenu = True
         b_EsistonoMenuFiles = True
@@ -192,10 +192,10 @@ Partial Public Class FormMainNew
     End Sub
     '***********************************
     Sub EditSupport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles EditSupportItem.Click
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Dim showStagedFooting As Boolean
         Try
-            Dim frm As New FRM_HelicalPileSupport(SelectedSupportIndex, Project3D.DesignSections(nSectionCur).MDSstage, nSectionCur, showStagedFooting)
+            Dim frm As New FRM_HelicalPileSupport(SelectedSupportIndex, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, nSectionCur, showStagedFooting)
         Catch ex As System.Exception
             MsgBox(ex.ToString, , "Mouse Move Error")
         End Try
@@ -208,8 +208,8 @@ Partial Public Class FormMainNew
     'Menu Item Squares
     '***********************************
     Private Sub EditBoring_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles EditBoringItem.Click
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        Dim myform As New LayerData(Project3D.DesignSections(oMySection).BoringIndex, oMySection, True, True)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        Dim myform As New LayerData(MOD_3D_Project.Project3D.DesignSections(oMySection).BoringIndex, oMySection, True, True)
         Try
             myform.Left = CInt(AnchorPoint.X - myform.Width / NumericConstants.GetDouble(11))
             myform.Top = CInt(AnchorPoint.Y - myform.Height / NumericConstants.GetDouble(11))
@@ -228,12 +228,12 @@ Partial Public Class FormMainNew
     '***************************************
     Private Sub SUR_Activate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFirstSource.Click
         '---------------------------------------------activate a surcharge
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage)
+            SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         Me.ParentForm.Invalidate()
         DrawRoutines123()
@@ -241,12 +241,12 @@ Partial Public Class FormMainNew
     '***************************************
     Private Sub SUR_Deactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineSecondSource.Click
         '---------------------------------------------deactivate a surcharge
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage)
+            SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         Me.ParentForm.Invalidate()
         DrawRoutines123()
@@ -255,37 +255,37 @@ Partial Public Class FormMainNew
     'Menu Item Squares
     '*******************************
     Private Sub SUR_Edit_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SurEditItem.Click
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        Dim frm As New FRM_EditSurfaceLoad(SelectedSurchargeIndex, Project3D.DesignSections(nSectionCur).MDSstage, oMySection)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        Dim frm As New FRM_EditSurfaceLoad(SelectedSurchargeIndex, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, oMySection)
         b_EsistonoMenu = True
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
     '********************************
     'Menu Item Squares
     Private Sub SUR_FromActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFirstTarget.Click
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             Try
-                ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
+                SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             Catch ex As Exception
             End Try
         End If
         b_EsistonoMenu = True
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
     Private Sub SUR_FromDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineSecondTarget.Click
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             Try
-                ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
+                SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             Catch ex As Exception
             End Try
             b_EsistonoMenu = True
-            ExamineAllLinks(oMySection, Project3D.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
             Me.ParentForm.Invalidate()
             DrawRoutines123()
         End If
@@ -294,24 +294,24 @@ Partial Public Class FormMainNew
     'Menu Item Squares
     '*******************************
     Private Sub SUR_BeforeActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineThirdTarget.Click
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, Project3D.DesignSections(nSectionCur).MDSstage)
+            SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
         b_EsistonoMenu = True
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
     Private Sub SUR_BeforeDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFourthTarget.Click
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, Project3D.DesignSections(nSectionCur).MDSstage)
+            SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
         b_EsistonoMenu = True
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
@@ -320,28 +320,28 @@ Partial Public Class FormMainNew
     '*******************************
     Private Sub SUR_AllActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFifthTarget.Click
         '--------------------------------------------surcharge, Activate All Stages
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             Try
-                ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, Project3D.DesignSections(oMySection).Nstages)
+                SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             Catch ex As Exception
             End Try
             b_EsistonoMenu = True
-            ExamineAllLinks(oMySection, Project3D.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
             Me.ParentForm.Invalidate()
             DrawRoutines123()
         End If
     End Sub
     Private Sub SUR_AllDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineSixthTarget.Click
         '---------------------------------------------surcharge, Deactivate All Stages
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             Try
-                ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, Project3D.DesignSections(oMySection).Nstages)
+                SummaryTableBuilder.ActivateSurcharge(MOD_3D_Project.Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, MOD_3D_Project.Project3D.DesignSections(oMySection).Nstages)
             Catch ex As Exception
             End Try
             b_EsistonoMenu = True
-            ExamineAllLinks(oMySection, Project3D.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
             Me.ParentForm.Invalidate()
             DrawRoutines123()
         End If
@@ -350,12 +350,12 @@ Partial Public Class FormMainNew
 #Region "Line Load Click Men Item"
     Private Sub LineL_Act_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineActItem.Click
         '---------------------------------------------activate a line load
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            ActivateLineLoad(Project3D.DesignSections(oMySection).LineLoads(Geometry), True, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage)
+            SummaryTableBuilder.ActivateLineLoad(MOD_3D_Project.Project3D.DesignSections(oMySection).LineLoads(Geometry), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         MenuRedrawMode = 0
         Me.ParentForm.Invalidate()
@@ -363,12 +363,12 @@ Partial Public Class FormMainNew
     End Sub
     Private Sub LineL_Deact_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineDeactItem.Click
         '---------------------------------------------deactivate a line load
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
         Try
-            ActivateLineLoad(Project3D.DesignSections(oMySection).LineLoads(Geometry), False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage)
+            SummaryTableBuilder.ActivateLineLoad(MOD_3D_Project.Project3D.DesignSections(oMySection).LineLoads(Geometry), False, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage)
         Catch ex As Exception
         End Try
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         b_EsistonoMenu = True
         MenuRedrawMode = 0
         Me.ParentForm.Invalidate()
@@ -378,24 +378,24 @@ Partial Public Class FormMainNew
     'Menu Item Squares
     '*******************************
     Private Sub LineL_Edit_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineEditItem.Click
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        Dim frm As New FRM_EditLineLoad(Geometry, Project3D.DesignSections(nSectionCur).MDSstage, oMySection)
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        Dim frm As New FRM_EditLineLoad(Geometry, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, oMySection)
         b_EsistonoMenu = True
         MenuRedrawMode = 0
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
     Private Sub LineL_fromAct_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFromActItem.Click
-        Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
-        If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
+        Dim oMySection As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, nSectionCur)
+        If MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             Try
-                ActivateLineLoad(Project3D.DesignSections(oMySection).LineLoads(Geometry), True, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).Nstages)
+                SummaryTableBuilder.ActivateLineLoad(MOD_3D_Project.Project3D.DesignSections(oMySection).LineLoads(Geometry), True, MOD_3D_Project.Project3D.DesignSections(nSectionCur).MDSstage, MOD_3D_Project.Project3D.DesignSections(nSectionCur).Nstages)
             Catch ex As Exception
             End Try
         End If
         b_EsistonoMenu = True
         MenuRedrawMode = 0
-        ExamineAllLinks(oMySection, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(oMySection, MOD_3D_Project.Project3D.DesignSections)
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub

@@ -37,10 +37,10 @@ Partial Public Class FormMainNew
         Dim iq, ir As Integer
         Dim nt As Integer
 
-        Dim nOldSecCur As Integer = Project3D.DesignSections(nSectionCur).BEAM_to_FEA_Parent
+        Dim nOldSecCur As Integer = CountryLookup.Project3D.DesignSections(nSectionCur).BEAM_to_FEA_Parent
 
-        For pm = 0 To Project3D.DesignSections.GetUpperBound(0)
-            nt = Math.Max(nt, Project3D.DesignSections(pm).Stages.Count - 1)
+        For pm = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
+            nt = Math.Max(nt, CountryLookup.Project3D.DesignSections(pm).Stages.Count - 1)
         Next
 
         AppState.AutoUpdate = False
@@ -54,12 +54,12 @@ Partial Public Class FormMainNew
 
         Else
 
-            iq = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, nSectionCur)
+            iq = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
 
             If n = 24 Then '   ctrl x
 
                 Dim bOK As Boolean
-                If Project3D.DesignSections(nSectionCur).IsCalculated Or Project3D.DesignSections(nSectionCur).Stages(nOldSecCur).IsCalculated Then
+                If CountryLookup.Project3D.DesignSections(nSectionCur).IsCalculated Or CountryLookup.Project3D.DesignSections(nSectionCur).Stages(nOldSecCur).IsCalculated Then
                     bOK = True
                 End If
 
@@ -85,14 +85,14 @@ Partial Public Class FormMainNew
                             Me._clickXs(4) = at
                             Me._clickYs(4) = mr
 
-                            SummaryTableBuilder.ResetCalculated(Project3D.DesignSections(iq).Stages, nOldSecCur, True)
+                            SummaryTableBuilder.ResetCalculated(CountryLookup.Project3D.DesignSections(iq).Stages, nOldSecCur, True)
                             Try
                                 SummaryTableBuilder.AddNewSurfaceSurcharge _
-                                (Project3D.DesignSections(iq).Surcharges, Me._clickXs(1), Me._clickYs(1), Me._clickXs(4), Me._clickYs(4), NumericConstants.GetDouble(9), NumericConstants.GetDouble(8), iq)
+                                (CountryLookup.Project3D.DesignSections(iq).Surcharges, Me._clickXs(1), Me._clickYs(1), Me._clickXs(4), Me._clickYs(4), NumericConstants.GetDouble(9), NumericConstants.GetDouble(8), iq)
                             Catch ex1 As Exception
                             End Try
 
-                            SummaryTableBuilder.ExamineAllLinks(iq, Project3D.DesignSections)
+                            SummaryTableBuilder.ExamineAllLinks(iq, CountryLookup.Project3D.DesignSections)
 
                             Me.CachedStageIndex = 0
 
@@ -114,20 +114,20 @@ Partial Public Class FormMainNew
                             Me._clickYs(1) = my
 
                             Try
-                                SummaryTableBuilder.AddNewSurfaceLineLoad(Project3D.DesignSections(iq).LLoads, False, _
+                                SummaryTableBuilder.AddNewSurfaceLineLoad(CountryLookup.Project3D.DesignSections(iq).LLoads, False, _
                                                          Me._clickXs(1), Me._clickYs(1), NumericConstants.GetDouble(9), NumericConstants.GetDouble(8), iq)
 
-                                SummaryTableBuilder.ExamineAllLinks(iq, Project3D.DesignSections)
+                                SummaryTableBuilder.ExamineAllLinks(iq, CountryLookup.Project3D.DesignSections)
                                 Me.CachedStageIndex = 0
                             Catch ex1 As Exception
 
                                 Me.CachedStageIndex = 0
-                                SummaryTableBuilder.RedimMyLineLoads(Project3D.DesignSections(iq).LLoads, _
-                                                    Project3D.DesignSections(iq).Stages.Count - 1)
-                                SummaryTableBuilder.AddNewSurfaceLineLoad(Project3D.DesignSections(iq).LLoads, True, _
+                                SummaryTableBuilder.RedimMyLineLoads(CountryLookup.Project3D.DesignSections(iq).LLoads, _
+                                                    CountryLookup.Project3D.DesignSections(iq).Stages.Count - 1)
+                                SummaryTableBuilder.AddNewSurfaceLineLoad(CountryLookup.Project3D.DesignSections(iq).LLoads, True, _
                                                          Me._clickXs(1), Me._clickYs(1), NumericConstants.GetDouble(9), NumericConstants.GetDouble(8), iq)
 
-                                SummaryTableBuilder.ExamineAllLinks(iq, Project3D.DesignSections)
+                                SummaryTableBuilder.ExamineAllLinks(iq, CountryLookup.Project3D.DesignSections)
 
                             End Try
 
@@ -183,14 +183,14 @@ Partial Public Class FormMainNew
             Me.AnchorPoint.X = e.X
             Me.AnchorPoint.Y = e.Y
 
-            Me.MouseX = (Me.MouseX - Me.HitIndex) / Project3D.DesignSections(nSectionCur).View.ScaleX + Project3D.DesignSections(nSectionCur).View.Xmin
-            Me.MouseY = (Me.HitColumn - Me.MouseY) / Project3D.DesignSections(nSectionCur).View.ScaleY + Project3D.DesignSections(nSectionCur).View.Ymax
+            Me.MouseX = (Me.MouseX - Me.HitIndex) / CountryLookup.Project3D.DesignSections(nSectionCur).View.ScaleX + CountryLookup.Project3D.DesignSections(nSectionCur).View.Xmin
+            Me.MouseY = (Me.HitColumn - Me.MouseY) / CountryLookup.Project3D.DesignSections(nSectionCur).View.ScaleY + CountryLookup.Project3D.DesignSections(nSectionCur).View.Ymax
 
 
-            If Me.MouseX < Project3D.DesignSections(nSectionCur).ProjectInfo.Left Then Me.MouseX = Project3D.DesignSections(nSectionCur).ProjectInfo.Left
-            If Me.MouseX > Project3D.DesignSections(nSectionCur).ProjectInfo.Right Then Me.MouseX = Project3D.DesignSections(nSectionCur).ProjectInfo.Right
-            If Me.MouseY > Project3D.DesignSections(nSectionCur).View.Ymax Then Me.MouseY = Project3D.DesignSections(nSectionCur).View.Ymax
-            If Me.MouseY < Project3D.DesignSections(nSectionCur).View.Ymin Then Me.MouseY = Project3D.DesignSections(nSectionCur).View.Ymin
+            If Me.MouseX < CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Left Then Me.MouseX = CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Left
+            If Me.MouseX > CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Right Then Me.MouseX = CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Right
+            If Me.MouseY > CountryLookup.Project3D.DesignSections(nSectionCur).View.Ymax Then Me.MouseY = CountryLookup.Project3D.DesignSections(nSectionCur).View.Ymax
+            If Me.MouseY < CountryLookup.Project3D.DesignSections(nSectionCur).View.Ymin Then Me.MouseY = CountryLookup.Project3D.DesignSections(nSectionCur).View.Ymin
 
             If AppState.SnapToGrid Then
 
@@ -205,14 +205,14 @@ Partial Public Class FormMainNew
             Dim sForce$ = "Force (Tz):"
             If AppState.ForceAxis = 1 Then sForce = "Force (Ty ):"
 
-            InfoStatusBar.Panels.Item(0).Text = sForce & (Project3D.DesignSections(nSectionCur).BEAM_to_FEA_Parent) & " Stage :" &
-                        (Project3D.DesignSections(nSectionCur).Stages.Count - 1)
+            InfoStatusBar.Panels.Item(0).Text = sForce & (CountryLookup.Project3D.DesignSections(nSectionCur).BEAM_to_FEA_Parent) & " Stage :" &
+                        (CountryLookup.Project3D.DesignSections(nSectionCur).Stages.Count - 1)
 
             InfoStatusBar.Panels.Item(1).Text = "   X: " & Me.MouseX
             InfoStatusBar.Panels.Item(3).Text = "   Y: " & Me.MouseY
 
-            InfoStatusBar.Panels.Item(17).Text = Math.Round((Project3D.DesignSections(nSectionCur).View.ScaleX /
-                                                  Project3D.DesignSections(nSectionCur).View.ScaleY), 3) & " "
+            InfoStatusBar.Panels.Item(17).Text = Math.Round((CountryLookup.Project3D.DesignSections(nSectionCur).View.ScaleX /
+                                                  CountryLookup.Project3D.DesignSections(nSectionCur).View.ScaleY), 3) & " "
 
             If Not CBool(AppState.DrawButtonsArePushed()) Then
                 InfoStatusBar.Panels.Item(2).Text = ""

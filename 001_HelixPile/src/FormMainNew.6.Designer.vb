@@ -28,11 +28,11 @@ Partial Public Class FormMainNew
     'This module draws the project
     '*************************
     Public Sub DrawProject(ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByVal nSection As Integer)
-        InfoStatusBar.Panels(0).Text = "Design Section " & Project3D.DesignSections(nSection).CurrentStage
+        InfoStatusBar.Panels(0).Text = "Design Section " & CountryLookup.Project3D.DesignSections(nSection).CurrentStage
 
         SummaryTableBuilder.PrimaryLabel = ""
 
-        InfoStatusBar.Panels(5).Text = "Project name: " & GeneralInfo().Panel & " Description: " & GeneralInfo().Finish & " Basis:" & GeneralInfo().Material & ")"
+        InfoStatusBar.Panels(5).Text = "Project name: " & CountryLookup.GeneralInfo().Panel & " Description: " & CountryLookup.GeneralInfo().Finish & " Basis:" & CountryLookup.GeneralInfo().Material & ")"
 
 
         Dim MyLegendStartY As Integer = 377
@@ -58,13 +58,13 @@ Partial Public Class FormMainNew
 
         'First check if this section is linked to another design section, and adjust global variables accordingly
         Dim nSectionD = nSection
-        nSectionD = SummaryTableBuilder.GetMyDSparent(Project3D.DesignSections, nSectionD)
+        nSectionD = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionD)
         If nSectionD < 0 Then nSectionD = nSection
 
         'Then assign values to each tabpage, depending on stage to be drawn
         Try
-            For c As Integer = 0 To Project3D.DesignSections(nSectionD).Stages().Count - 1
-                SectionTabs.TabPages(c).Text = Project3D.DesignSections(nSectionD).Stages(c).Name
+            For c As Integer = 0 To CountryLookup.Project3D.DesignSections(nSectionD).Stages().Count - 1
+                SectionTabs.TabPages(c).Text = CountryLookup.Project3D.DesignSections(nSectionD).Stages(c).Name
             Next
         Catch ex As Exception
 
@@ -72,27 +72,27 @@ Partial Public Class FormMainNew
 
         'Check which construction stage is selected
         DrawLegendsOnSide = False
-        If Project3D.DesignSections(nSection).CurrentStage <> SectionTabs.SelectedIndex Then
-            Project3D.DesignSections(nSection).CurrentStage = Math.Min(SectionTabs.SelectedIndex, Project3D.DesignSections(nSection).Stages().Count - 1)
-            Project3D.DesignSections(nSection).CurrentStage = Math.Max(Project3D.DesignSections(nSection).CurrentStage, 0)
+        If CountryLookup.Project3D.DesignSections(nSection).CurrentStage <> SectionTabs.SelectedIndex Then
+            CountryLookup.Project3D.DesignSections(nSection).CurrentStage = Math.Min(SectionTabs.SelectedIndex, CountryLookup.Project3D.DesignSections(nSection).Stages().Count - 1)
+            CountryLookup.Project3D.DesignSections(nSection).CurrentStage = Math.Max(CountryLookup.Project3D.DesignSections(nSection).CurrentStage, 0)
         End If
-        Dim iStage As Integer = Project3D.DesignSections(nSection).CurrentStage
+        Dim iStage As Integer = CountryLookup.Project3D.DesignSections(nSection).CurrentStage
 
         'assign values to drawing scales
-        Project3D.DesignSections(nSection).GroundProfile.Xmax = Project3D.DesignSections(nSection).Geometry.Right
-        Project3D.DesignSections(nSection).GroundProfile.Xmin = Project3D.DesignSections(nSection).Geometry.Left
-        Project3D.DesignSections(nSection).GroundProfile.Ymax = Project3D.DesignSections(nSection).Geometry.Top
-        Project3D.DesignSections(nSection).GroundProfile.Ymin = Project3D.DesignSections(nSection).Geometry.Bottom
-        Project3D.DesignSections(nSection).GroundProfile.XLabel = "Soil Color Levels (" & Project3D.DesignSections(nSection).ProjectInfo.Panel & ")"
-        Project3D.DesignSections(nSection).GroundProfile.YLabel = "Fs Levels (" & Project3D.DesignSections(nSection).ProjectInfo.Panel & ")"
+        CountryLookup.Project3D.DesignSections(nSection).GroundProfile.Xmax = CountryLookup.Project3D.DesignSections(nSection).Geometry.Right
+        CountryLookup.Project3D.DesignSections(nSection).GroundProfile.Xmin = CountryLookup.Project3D.DesignSections(nSection).Geometry.Left
+        CountryLookup.Project3D.DesignSections(nSection).GroundProfile.Ymax = CountryLookup.Project3D.DesignSections(nSection).Geometry.Top
+        CountryLookup.Project3D.DesignSections(nSection).GroundProfile.Ymin = CountryLookup.Project3D.DesignSections(nSection).Geometry.Bottom
+        CountryLookup.Project3D.DesignSections(nSection).GroundProfile.XLabel = "Soil Color Levels (" & CountryLookup.Project3D.DesignSections(nSection).ProjectInfo.Panel & ")"
+        CountryLookup.Project3D.DesignSections(nSection).GroundProfile.YLabel = "Fs Levels (" & CountryLookup.Project3D.DesignSections(nSection).ProjectInfo.Panel & ")"
 
 
         Dim MyWidthAvailable As Integer = MyWidth, MySoilLayerLegendWidth As Integer = 899
         MyHeight = Me.Height - Me.BottomMargin - Me.HitColumn
         DrawLegendsOnSide = False
 
-        If (Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) AndAlso Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = False Then
-            Select Case Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Index
+        If (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) AndAlso CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = False Then
+            Select Case CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Index
                 Case 257, 258
                     MySoilLayerLegendWidth = 831
             End Select
@@ -100,10 +100,10 @@ Partial Public Class FormMainNew
 
         If AppState.ShowHingeSymbols = False Then
 
-            If (Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) Then
+            If (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) Then
                 DrawLegendsOnSide = True
             End If
-            If Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic Then
+            If CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic Then
                 If AppState.MemberFlags(23) Then
                     AnalysisTitleOnSide = True
                 End If
@@ -120,7 +120,7 @@ Partial Public Class FormMainNew
                     AnalysisTitleOnSide = True
                 End If
             End If
-            If Project3D.DesignSections(nSection).IsCalculated Then
+            If CountryLookup.Project3D.DesignSections(nSection).IsCalculated Then
                 ResultLegendsOnSide = False
                 If AppState.MemberFlags(71) Then
                     ResultLegendsOnSide = True
@@ -133,7 +133,7 @@ Partial Public Class FormMainNew
             If AnalysisTitleOnSide Then DrawLegendsOnSide = True
         Else
             MyWidthAvailable = MyWidth - MySoilLayerLegendWidth - 37
-            If Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic Then
+            If CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic Then
                 If AppState.MemberFlags(23) Then
                     AnalysisTitleOnSide = True
                 End If
@@ -150,7 +150,7 @@ Partial Public Class FormMainNew
                     AnalysisTitleOnSide = True
                 End If
             End If
-            If Project3D.DesignSections(nSection).IsCalculated Then
+            If CountryLookup.Project3D.DesignSections(nSection).IsCalculated Then
                 ResultLegendsOnSide = False
                 If AppState.MemberFlags(71) Then
                     ResultLegendsOnSide = True
@@ -163,11 +163,11 @@ Partial Public Class FormMainNew
         End If
 
         'Make font smaller if the available height is small
-        If (Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) AndAlso MyHeight - Me.HitColumn < 809 Then
+        If (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) AndAlso MyHeight - Me.HitColumn < 809 Then
             Dim nLegendLines As Integer = 77
-            If Project3D.DesignSections(nSection).Stages(0).UseConventional = False Then nLegendLines -= 5
-            If Project3D.DesignSections(nSection).Stages(0).UseSprings = False Then nLegendLines -= 5
-            If Project3D.DesignSections(nSection).Stages(0).EQ_Use Then nLegendLines += 5
+            If CountryLookup.Project3D.DesignSections(nSection).Stages(0).UseConventional = False Then nLegendLines -= 5
+            If CountryLookup.Project3D.DesignSections(nSection).Stages(0).UseSprings = False Then nLegendLines -= 5
+            If CountryLookup.Project3D.DesignSections(nSection).Stages(0).EQ_Use Then nLegendLines += 5
             nLegendLines += 1
             Dim fontSize As Double = (MyHeight - Me.HitColumn - SectionTabs.Height - InfoStatusBar.Height) / nLegendLines
             fontSize = Int(fontSize)
@@ -189,7 +189,7 @@ Partial Public Class FormMainNew
 
 
         'check to see if the space is enough to draw both legends. Otherwise move things to the left
-        If (Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) AndAlso (MyHeight < (65 + MyLegendStepY + 42) And AnalysisTitleOnSide) Then
+        If (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True Or CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = True) AndAlso (MyHeight < (65 + MyLegendStepY + 42) And AnalysisTitleOnSide) Then
             MyWidthAvailable = MyWidthAvailable - 364 'move to the left
             DrawPrintBorder = True
 
@@ -201,23 +201,23 @@ Partial Public Class FormMainNew
         End If
 
 
-        GraphDrawing2.SetDrawingScales(Project3D.DesignSections(nSection).GroundProfile, MyWidthAvailable, MyHeight, Me.HitIndex, Me.HitColumn)
-        If AppState.FlagFk Then GraphDrawing2.SetDrawingScaleActual(g, Project3D.DesignSections(nSection).GroundProfile, Project3D.GeneralInfo, AppState.DefaultSpacing)
-        Me.DetectionScaleX = AppState.DetermineLoadDrawingScale(iStage, Project3D.DesignSections(nSection), Project3D.DesignSections(nSection).GroundProfile, False, True)
-        Me._marginTop = AppState.DeterminePlateLoadDrawingScale(iStage, Project3D.DesignSections(nSection), Project3D.DesignSections(nSection).GroundProfile)
-        Me.DetectionScale = AppState.DetermineLoadDrawingScale(iStage, Project3D.DesignSections(nSection), Project3D.DesignSections(nSection).GroundProfile, True, False)
+        GraphDrawing2.SetDrawingScales(CountryLookup.Project3D.DesignSections(nSection).GroundProfile, MyWidthAvailable, MyHeight, Me.HitIndex, Me.HitColumn)
+        If AppState.FlagFk Then GraphDrawing2.SetDrawingScaleActual(g, CountryLookup.Project3D.DesignSections(nSection).GroundProfile, CountryLookup.Project3D.GeneralInfo, AppState.DefaultSpacing)
+        Me.DetectionScaleX = AppState.DetermineLoadDrawingScale(iStage, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D.DesignSections(nSection).GroundProfile, False, True)
+        Me._marginTop = AppState.DeterminePlateLoadDrawingScale(iStage, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D.DesignSections(nSection).GroundProfile)
+        Me.DetectionScale = AppState.DetermineLoadDrawingScale(iStage, CountryLookup.Project3D.DesignSections(nSection), CountryLookup.Project3D.DesignSections(nSection).GroundProfile, True, False)
         Me.DetectionScale *= 68 * 0.75
 
         Dim dsProj As GraphDrawing2.GraphSettings, dsData As ProjectInfoHelper.ProjectInfo2
-        dsProj = Project3D.DesignSections(nSection).GroundProfile
-        dsData = Project3D.DesignSections(nSection).Geometry
-        If AppState.ResultAxesDisplayed(Project3D.DesignSections(nSection), iStage, AppState.MemberFlags) Then
+        dsProj = CountryLookup.Project3D.DesignSections(nSection).GroundProfile
+        dsData = CountryLookup.Project3D.DesignSections(nSection).Geometry
+        If AppState.ResultAxesDisplayed(CountryLookup.Project3D.DesignSections(nSection), iStage, AppState.MemberFlags) Then
             Me.DetectionScaleX /= 43
             Me.DetectionScale /= 43
         End If
 
-        ResultsAreShown = SummaryTableBuilder.ResultsAreShown(Project3D.DesignSections(nSection), iStage, AppState.MemberFlags)
-        If Project3D.DesignSections(nSection).IsCalculated And AppState.ShowGridNumbers Then
+        ResultsAreShown = SummaryTableBuilder.ResultsAreShown(CountryLookup.Project3D.DesignSections(nSection), iStage, AppState.MemberFlags)
+        If CountryLookup.Project3D.DesignSections(nSection).IsCalculated And AppState.ShowGridNumbers Then
             LegendsOnSide = ResultsAreShown
             MyLegendStartY = CInt(AppState.CutoffDepth)
             MyLoadLegendY = Math.Max(MyLegendStartY - 71, 0)
@@ -228,10 +228,10 @@ Partial Public Class FormMainNew
         Dim ListAllItems As Boolean = False
 
         Try
-            If Not (AppState.ShowMeshNodes And Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
+            If Not (AppState.ShowMeshNodes And CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
 
                 'Draw borings
-                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, AppState.ShowMeshNodes, ListAllItems, Project3D.Legend)
+                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, AppState.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Legend)
 
             End If
         Catch ex As Exception
@@ -239,11 +239,11 @@ Partial Public Class FormMainNew
         End Try
 
         'Draw soil layers
-        If Not Project3D.DesignSections(nSection).UseCustomLineMode Then
+        If Not CountryLookup.Project3D.DesignSections(nSection).UseCustomLineMode Then
             Try
 
 
-                SummaryTableBuilder.DrawLayers(g, MyWidth, MyHeight, Project3D.DesignSections(nSectionD).Stages(iStage), dsProj, dsData, Me.HitIndex, Me.HitColumn, Project3D.DesignSections(nSectionD).BoringIndex, LegendsOnSide, MyLegendStartY, Project3D.DesignSections(nSectionD).UseRightWall, Project3D.DesignSections(nSectionD).ProjectInfo.Bottom, Project3D)
+                SummaryTableBuilder.DrawLayers(g, MyWidth, MyHeight, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage), dsProj, dsData, Me.HitIndex, Me.HitColumn, CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex, LegendsOnSide, MyLegendStartY, CountryLookup.Project3D.DesignSections(nSectionD).UseRightWall, CountryLookup.Project3D.DesignSections(nSectionD).ProjectInfo.Bottom, CountryLookup.Project3D)
 
 
             Catch ex As Exception
@@ -252,18 +252,18 @@ Partial Public Class FormMainNew
         End If
 
         Try
-            If Project3D.DesignSections(nSectionD).UseCustomLineMode Then
-                SummaryTableBuilder.DrawCustomSoilLayers(g, dsProj, iStage, Project3D.DesignSections(nSectionD), Me.HitIndex, Me.HitColumn, LegendsOnSide, MyLegendStartY)
-                SummaryTableBuilder.DrawCustomLayerLines(g, Project3D.DesignSections(nSectionD), dsProj, Me.HitIndex, Me.HitColumn, AppState.TitleFont)
+            If CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode Then
+                SummaryTableBuilder.DrawCustomSoilLayers(g, dsProj, iStage, CountryLookup.Project3D.DesignSections(nSectionD), Me.HitIndex, Me.HitColumn, LegendsOnSide, MyLegendStartY)
+                SummaryTableBuilder.DrawCustomLayerLines(g, CountryLookup.Project3D.DesignSections(nSectionD), dsProj, Me.HitIndex, Me.HitColumn, AppState.TitleFont)
             End If
         Catch ex As Exception
 
         End Try
 
         Try
-            If Not (AppState.ShowMeshNodes And Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
+            If Not (AppState.ShowMeshNodes And CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode) Then
                 'Draw borings
-                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, AppState.ShowMeshNodes, ListAllItems, Project3D.Legend)
+                SummaryTableBuilder.DrawMyBorings(g, MyWidth, MyHeight, CountryLookup.Project3D.Borings, dsProj, dsData, Me.HitIndex, Me.HitColumn, iStage, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLegendStartY, GeneralLegendFont, SoilCodeFont, AppState.ShowMeshNodes, ListAllItems, CountryLookup.Project3D.Legend)
 
             End If
         Catch ex As Exception
@@ -272,27 +272,27 @@ Partial Public Class FormMainNew
 
         'draw cpt
         Try
-            If Project3D.DesignSections(AppState.SelectedLoadCase).CPTindex >= 0 Then
+            If CountryLookup.Project3D.DesignSections(AppState.SelectedLoadCase).CPTindex >= 0 Then
                 Dim CPTrqdPosition As Integer = 0
-                Dim dSoilLayerLegendOffset As Double = (Project3D.DesignSections(nSectionD).Anchors3(0).XCoordinate() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
+                Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).XCoordinate() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
                 If dSoilLayerLegendOffset < 91 Then CPTrqdPosition = 290
                 If CptAnalysis.UseLegacyFormat Then
-                    Project3D.CptSoundings(Project3D.DesignSections(nSectionD).CPTindex).DrawSBTNgraph(g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CountryLookup.Project3D.CptSoundings(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).DrawSBTNgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                     CPTrqdPosition += 379
                 End If
 
                 If AppState.MemberFlags(260) Then
-                    Project3D.CptSoundings(Project3D.DesignSections(nSectionD).CPTindex).Draw_qtgraph(g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CountryLookup.Project3D.CptSoundings(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_qtgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                     CPTrqdPosition += 379
                 End If
 
                 If AppState.MemberFlags(173) Then
-                    Project3D.CptSoundings(Project3D.DesignSections(nSectionD).CPTindex).Draw_fsgraph(g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CountryLookup.Project3D.CptSoundings(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_fsgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                     CPTrqdPosition += 379
                 End If
 
                 If AppState.MemberFlags(261) Then
-                    Project3D.CptSoundings(Project3D.DesignSections(nSectionD).CPTindex).Draw_u2graph(g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, Project3D.DesignSections(nSectionD), CPTrqdPosition)
+                    CountryLookup.Project3D.CptSoundings(CountryLookup.Project3D.DesignSections(nSectionD).CPTindex).Draw_u2graph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), CPTrqdPosition)
                 End If
 
             End If
@@ -307,29 +307,29 @@ Partial Public Class FormMainNew
 
                 Dim DrawSPT As Boolean = False
                 'Determine if any options was selected which requires the soil SPT table
-                If Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.Soil_EstimateE_FromSPT Then
+                If CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.Soil_EstimateE_FromSPT Then
                     DrawSPT = True
                 End If
-                If Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.Soil_EstimateSu_FromSPT Then
+                If CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.Soil_EstimateSu_FromSPT Then
                     DrawSPT = True
                 End If
 
-                If Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.SoilFrictionFromSPT > 0 Then
+                If CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.SoilFrictionFromSPT > 0 Then
                     DrawSPT = True
                 End If
-                If Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.BearingCapEquation = 2 Then
+                If CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.BearingCapEquation = 2 Then
                     DrawSPT = True
                 End If
-                If Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.BearingCapEquation = 7 AndAlso Project3D.SptBorings(Project3D.DesignSections(nSectionD).SPTindex).IsTexasCone Then
+                If CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).GeneralInfo.BearingCapEquation = 7 AndAlso CountryLookup.Project3D.SptBorings(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).IsTexasCone Then
                     DrawSPT = True
                 End If
                 If DrawSPT = True Or AppState.HasUnsavedChanges Then
-                    If Project3D.DesignSections(nSectionD).SPTindex >= 0 Then
+                    If CountryLookup.Project3D.DesignSections(nSectionD).SPTindex >= 0 Then
                         Dim SPTrqdPosition As Integer = 0
-                        Dim dSoilLayerLegendOffset As Double = (Project3D.DesignSections(nSectionD).Anchors3(0).XCoordinate() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
+                        Dim dSoilLayerLegendOffset As Double = (CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0).XCoordinate() - dsProj.Xmin) * dsProj.XScale - 26 - Me.HitIndex
                         If dSoilLayerLegendOffset < 91 Then SPTrqdPosition = 290
-                        Project3D.SptBorings(Project3D.DesignSections(nSectionD).SPTindex).DrawSPTgraph(g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, Project3D.DesignSections(nSectionD), SPTrqdPosition)
-                        If Project3D.SptBorings(Project3D.DesignSections(nSectionD).SPTindex).MaxRQD() > 8 Then Project3D.SptBorings(Project3D.DesignSections(nSectionD).SPTindex).DrawRQDgraph(g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, Project3D.DesignSections(nSectionD), SPTrqdPosition + 54)
+                        CountryLookup.Project3D.SptBorings(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).DrawSPTgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SPTrqdPosition)
+                        If CountryLookup.Project3D.SptBorings(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).MaxRQD() > 8 Then CountryLookup.Project3D.SptBorings(CountryLookup.Project3D.DesignSections(nSectionD).SPTindex).DrawRQDgraph(g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).EL(1), Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, 44, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SPTrqdPosition + 54)
 
 
                     End If
@@ -342,16 +342,16 @@ Partial Public Class FormMainNew
 
         'Draw the stage surface
         Try
-            SummaryTableBuilder.DrawStageSurface(g, Me.HitIndex, Me.HitColumn, Project3D.DesignSections(nSectionD).Stages(iStage), dsData, dsProj, Project3D.DesignSections(nSectionD), SoilCodeFont)
+            SummaryTableBuilder.DrawStageSurface(g, Me.HitIndex, Me.HitColumn, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage), dsData, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), SoilCodeFont)
         Catch ex As Exception
 
         End Try
 
 
         'draw groundwater grid data
-        If Project3D.DesignSections(nSection).IsCalculated AndAlso (Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic And AppState.MemberFlags(25)) Then
+        If CountryLookup.Project3D.DesignSections(nSection).IsCalculated AndAlso (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsStageSeismic And AppState.MemberFlags(25)) Then
             Try
-                FlowBoundaryHelpers.DrawGroundWaterGrid(g, Project3D.DesignSections(nSection).Stages(iStage).ReferenceFactors, dsProj, dsData, Me.HitIndex, Me.HitColumn)
+                FlowBoundaryHelpers.DrawGroundWaterGrid(g, CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).ReferenceFactors, dsProj, dsData, Me.HitIndex, Me.HitColumn)
             Catch ex As Exception
 
             End Try
@@ -360,14 +360,14 @@ Partial Public Class FormMainNew
 
         'draw groundwater table
         Try
-            FlowBoundaryHelpers.DrawGroundWaterTable(g, Project3D.DesignSections(nSectionD).Stages(iStage).WaterData, Project3D.DesignSections(nSectionD).Stages(iStage), iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, True, Project3D.DesignSections(nSectionCur).ProjectInfo.Left, Project3D.DesignSections(nSectionCur).ProjectInfo.Right, LegendsOnSide, MyLegendStartY, SoilCodeFont)
+            FlowBoundaryHelpers.DrawGroundWaterTable(g, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).WaterData, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage), iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, True, CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Left, CountryLookup.Project3D.DesignSections(nSectionCur).ProjectInfo.Right, LegendsOnSide, MyLegendStartY, SoilCodeFont)
         Catch ex As Exception
 
         End Try
 
         'draw waves
         Try
-            SupportDrawingModule.BoringSectionRenderer.DrawWaves(g, Project3D.DesignSections(nSectionD).Stages(iStage).WaterData, Project3D.DesignSections(nSectionD).Stages(iStage), Me.HitIndex, Me.HitColumn, dsProj, dsData, False, 8, 8, SoilCodeFont, Project3D.DesignSections(nSectionCur), Me.DetectionOffsetX, Me.DetectionOffsetY)
+            SupportDrawingModule.BoringSectionRenderer.DrawWaves(g, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).WaterData, CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage), Me.HitIndex, Me.HitColumn, dsProj, dsData, False, 8, 8, SoilCodeFont, CountryLookup.Project3D.DesignSections(nSectionCur), Me.DetectionOffsetX, Me.DetectionOffsetY)
         Catch ex As Exception
 
         End Try
@@ -377,13 +377,13 @@ Partial Public Class FormMainNew
         'draw surcharges
 
         Try
-            SummaryTableBuilder.DrawSurcharges(g, Project3D.DesignSections(nSectionD).Surcharges, Project3D.DesignSections(nSectionD).Stages(), iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScaleX, Project3D.DesignSections(nSectionD), LegendsOnSide, MyLoadLegendY, GeneralLegendFont)
+            SummaryTableBuilder.DrawSurcharges(g, CountryLookup.Project3D.DesignSections(nSectionD).Surcharges, CountryLookup.Project3D.DesignSections(nSectionD).Stages(), iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScaleX, CountryLookup.Project3D.DesignSections(nSectionD), LegendsOnSide, MyLoadLegendY, GeneralLegendFont)
         Catch ex As Exception
 
         End Try
 
         Try
-            SummaryTableBuilder.DrawLineLoads(g, Project3D.DesignSections(nSectionD).LineLoads, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, LegendsOnSide, MyLoadLegendY, GeneralLegendFont)
+            SummaryTableBuilder.DrawLineLoads(g, CountryLookup.Project3D.DesignSections(nSectionD).LineLoads, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, LegendsOnSide, MyLoadLegendY, GeneralLegendFont)
         Catch ex As Exception
 
         End Try
@@ -393,12 +393,12 @@ Partial Public Class FormMainNew
         Dim WhichStageToDrawU As Integer = 0
         Dim MyDSsectionIndex As Integer = nSectionD
         Try
-            If Project3D.DesignSections(nSection).IsCalculated And Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then MyDSsectionIndex = nSection
+            If CountryLookup.Project3D.DesignSections(nSection).IsCalculated And CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then MyDSsectionIndex = nSection
         Catch ex As Exception
 
         End Try
-        Dim MyStartX As Double = Project3D.DesignSections(nSection).ViewY - Project3D.DesignSections(nSection).ViewWidth / 22
-        Dim myendx As Double = Project3D.DesignSections(nSection).ViewY + Project3D.DesignSections(nSection).ViewWidth / 22
+        Dim MyStartX As Double = CountryLookup.Project3D.DesignSections(nSection).ViewY - CountryLookup.Project3D.DesignSections(nSection).ViewWidth / 22
+        Dim myendx As Double = CountryLookup.Project3D.DesignSections(nSection).ViewY + CountryLookup.Project3D.DesignSections(nSection).ViewWidth / 22
 
 
         Try
@@ -408,7 +408,7 @@ Partial Public Class FormMainNew
             ResultLegendsOnSide = False
 
             If AppState.MemberFlags(71) Then
-                If Project3D.DesignSections(nSection).IsCalculated And Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
+                If CountryLookup.Project3D.DesignSections(nSection).IsCalculated And CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
                     MyDSsectionIndex = nSection
                     DrawLegendsOnSide = True
                     ResultLegendsOnSide = True
@@ -419,10 +419,10 @@ Partial Public Class FormMainNew
 
 
 
-            If Project3D.DesignSections(nSection).DeepFNDanalysisMode = 0 Then
-                SummaryTableBuilder.DrawPileSupports(g, Project3D.DesignSections(MyDSsectionIndex).Anchors3, dsProj, dsData, Me.HitIndex, Me.HitColumn, Me._marginTop, iStage, LegendsOnSide, MyLegendStartY, DrawLegendsOnSide, WhichStageToDrawU, GeneralLegendFont, Project3D.DesignSections(nSection))
+            If CountryLookup.Project3D.DesignSections(nSection).DeepFNDanalysisMode = 0 Then
+                SummaryTableBuilder.DrawPileSupports(g, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3, dsProj, dsData, Me.HitIndex, Me.HitColumn, Me._marginTop, iStage, LegendsOnSide, MyLegendStartY, DrawLegendsOnSide, WhichStageToDrawU, GeneralLegendFont, CountryLookup.Project3D.DesignSections(nSection))
             Else
-                SummaryTableBuilder.DrawPileCaps(g, Project3D.DesignSections(MyDSsectionIndex).Footings, dsProj, dsData, Me.HitIndex, Me.HitColumn, Me._marginTop, iStage, LegendsOnSide, MyLegendStartY, DrawLegendsOnSide, WhichStageToDrawU, GeneralLegendFont, Project3D.DesignSections(nSection), True, MyStartX, myendx)
+                SummaryTableBuilder.DrawPileCaps(g, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Footings, dsProj, dsData, Me.HitIndex, Me.HitColumn, Me._marginTop, iStage, LegendsOnSide, MyLegendStartY, DrawLegendsOnSide, WhichStageToDrawU, GeneralLegendFont, CountryLookup.Project3D.DesignSections(nSection), True, MyStartX, myendx)
             End If
 
         Catch ex As Exception
@@ -430,19 +430,19 @@ Partial Public Class FormMainNew
         End Try
 
         If AppState.ShowCentroids Or AppState.ShowAnnotations Or AppState.ShowDimensionLines Then
-            If Project3D.DesignSections(nSection).IsCalculated And Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
+            If CountryLookup.Project3D.DesignSections(nSection).IsCalculated And CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
                 MyDSsectionIndex = nSection
             End If
         End If
 
         'draw pile loads
-        If Project3D.DesignSections(nSection).DeepFNDanalysisMode = 0 Then
+        If CountryLookup.Project3D.DesignSections(nSection).DeepFNDanalysisMode = 0 Then
             Try
-                If Project3D.DesignSections(nSectionD).Anchors3.Count <> 0 Then
-                    Dim LoadDirection As Boolean = Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.DetermineLoadDirection(iStage, Project3D.DesignSections(MyDSsectionIndex), Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results, CodeTables.IsPileVisible, CodeTables.IsPileHidden)
-                    Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.Draw(g, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Pile, LoadDirection, UsePrintPageSetup, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
-                    Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Calculation.Draw(g, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Pile, LoadDirection, UsePrintPageSetup)
-                    Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.DrawMoment(g, iStage, dsProj.XScale, dsProj.YScale, Me.HitIndex, Me.HitColumn, dsData, Me.DetectionScale, SoilCodeFont)
+                If CountryLookup.Project3D.DesignSections(nSectionD).Anchors3.Count <> 0 Then
+                    Dim LoadDirection As Boolean = CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.DetermineLoadDirection(iStage, CountryLookup.Project3D.DesignSections(MyDSsectionIndex), CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results, CodeTables.IsPileVisible, CodeTables.IsPileHidden)
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.Draw(g, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Pile, LoadDirection, UsePrintPageSetup, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Calculation.Draw(g, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Me.DetectionScale, False, MyLoadLegendY, GeneralLegendFont, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Pile, LoadDirection, UsePrintPageSetup)
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).MyLoads.DrawMoment(g, iStage, dsProj.XScale, dsProj.YScale, Me.HitIndex, Me.HitColumn, dsData, Me.DetectionScale, SoilCodeFont)
                 End If
             Catch ex As Exception
 
@@ -450,25 +450,25 @@ Partial Public Class FormMainNew
         End If
 
         'draw lateral load analysis
-        If Project3D.DesignSections(nSection).DeepFNDanalysisMode = 0 Then
+        If CountryLookup.Project3D.DesignSections(nSection).DeepFNDanalysisMode = 0 Then
             Dim LateralAnalysisResultMyWidth As Integer = 0
             Dim LateralAnalysisResultX As Integer = 0
             Dim LateralAnalysisResultWidth As Integer = 0
 
             Try
-                Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).SetGraphPositionsFromRight(Project3D.DesignSections(MyDSsectionIndex), dsProj, LateralAnalysisResultX, LateralAnalysisResultWidth, AppState.MemberFlags)
+                CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).SetGraphPositionsFromRight(CountryLookup.Project3D.DesignSections(MyDSsectionIndex), dsProj, LateralAnalysisResultX, LateralAnalysisResultWidth, AppState.MemberFlags)
             Catch ex As Exception
 
             End Try
 
             'Draw DepthCap graph
             Try
-                If AppState.MemberFlags(74) And Project3D.DesignSections(MyDSsectionIndex).IsCalculated Then
-                    If Project3D.DesignSections(MyDSsectionIndex).Stages(0).GeneralInfo.PerformDepthAnalysis Then
+                If AppState.MemberFlags(74) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated Then
+                    If CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Stages(0).GeneralInfo.PerformDepthAnalysis Then
                         'axial transfer
                         LateralAnalysisResultMyWidth = 290
 
-                        Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).DrawDepthCapGraph(iStage, g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultX, dsProj, Project3D.DesignSections(nSectionD))
+                        CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).DrawDepthCapGraph(iStage, g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultX, dsProj, CountryLookup.Project3D.DesignSections(nSectionD))
                     End If
                 End If
             Catch ex As Exception
@@ -477,9 +477,9 @@ Partial Public Class FormMainNew
 
             'draw torque graph
             Try
-                If AppState.MemberFlags(257) And Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).IsHelical() AndAlso Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.UseTorque Then
+                If AppState.MemberFlags(257) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).IsHelical() AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.UseTorque Then
                     Dim MyIntendedGraphWidth As Integer = LateralAnalysisResultX + LateralAnalysisResultWidth
-                    Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.DrawTorqueGraph(iStage, g, Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultWidth, dsProj, Project3D.DesignSections(nSectionD), AppState.MemberFlags(37), 0, MyIntendedGraphWidth, Project3D.DesignSections(nSectionD).Anchors3(0))
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).Results.DrawTorqueGraph(iStage, g, CountryLookup.Project3D.DesignSections(nSectionD).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultWidth, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), AppState.MemberFlags(37), 0, MyIntendedGraphWidth, CountryLookup.Project3D.DesignSections(nSectionD).Anchors3(0))
                 End If
             Catch ex As Exception
 
@@ -487,9 +487,9 @@ Partial Public Class FormMainNew
 
             'settlements
             Try
-                If AppState.MemberFlags(70) And Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso Project3D.DesignSections(MyDSsectionIndex).Stages(iStage).GeneralInfo.PerformSettlementAnalysis Then
+                If AppState.MemberFlags(70) And CountryLookup.Project3D.DesignSections(MyDSsectionIndex).IsCalculated AndAlso CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Stages(iStage).GeneralInfo.PerformSettlementAnalysis Then
 
-                    Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).DrawSettlementPY_Graph(iStage, g, Project3D.DesignSections(MyDSsectionIndex).Geometry, dsProj.YScale, Project3D.Borings(Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultX, dsProj, Project3D.DesignSections(nSectionD), 41, LateralAnalysisResultMyWidth)
+                    CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Anchors3(0).DrawSettlementPY_Graph(iStage, g, CountryLookup.Project3D.DesignSections(MyDSsectionIndex).Geometry, dsProj.YScale, CountryLookup.Project3D.Borings(CountryLookup.Project3D.DesignSections(nSectionD).BoringIndex).Z, Me.HitIndex, Me.HitColumn, GeneralLegendFont, SoilCodeFont, LateralAnalysisResultX, dsProj, CountryLookup.Project3D.DesignSections(nSectionD), 41, LateralAnalysisResultMyWidth)
                 End If
             Catch ex As Exception
 
@@ -497,7 +497,7 @@ Partial Public Class FormMainNew
 
 
             'Show degrees of unity
-            If Project3D.DesignSections(nSection).IsCalculated And Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
+            If CountryLookup.Project3D.DesignSections(nSection).IsCalculated And CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
                 Try
 
 
@@ -507,7 +507,7 @@ Partial Public Class FormMainNew
                         If AppState.ShowCentroids Then MyDegOfUnitySummary = ("Latest Analysis")
                         If AppState.ShowAnnotations Then MyDegOfUnitySummary = ("DCR Analysis")
                         If AppState.ShowDimensionLines Then MyDegOfUnitySummary = ("ASD Factor of Saftey")
-                        FlowBoundaryHelpers.DrawShadeMeasureWithInterColorUpperLimit1(g, MyGWlegendPosition.X, MyGWlegendPosition.Y, 26, 1083, Project3D.DesignSections(nSection).MaxDemand, MyDegOfUnitySummary, 5, SoilCodeFont)
+                        FlowBoundaryHelpers.DrawShadeMeasureWithInterColorUpperLimit1(g, MyGWlegendPosition.X, MyGWlegendPosition.Y, 26, 1083, CountryLookup.Project3D.DesignSections(nSection).MaxDemand, MyDegOfUnitySummary, 5, SoilCodeFont)
 
                         If Not DrawPrintBorder Then
                             MyGWlegendPosition.X += MyLegendStepX
@@ -526,9 +526,9 @@ Partial Public Class FormMainNew
 
             'Draw lateral analysis results
             Try
-                If Project3D.DesignSections(nSection).IsCalculated And Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
+                If CountryLookup.Project3D.DesignSections(nSection).IsCalculated And CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsCalculated Then
 
-                    Project3D.DesignSections(nSection).DrawLateralAnalysisResults(g, iStage, Project3D.DesignSections(nSection).Anchors3(0), AppState.MemberFlags, dsProj, Me.HitIndex, Me.HitColumn, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
+                    CountryLookup.Project3D.DesignSections(nSection).DrawLateralAnalysisResults(g, iStage, CountryLookup.Project3D.DesignSections(nSection).Anchors3(0), AppState.MemberFlags, dsProj, Me.HitIndex, Me.HitColumn, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
 
                 End If
             Catch ex As Exception
@@ -537,26 +537,26 @@ Partial Public Class FormMainNew
         End If
 
         'Draw pile cap analysis Results
-        If Project3D.DesignSections(nSection).DeepFNDanalysisMode = 1 Then
+        If CountryLookup.Project3D.DesignSections(nSection).DeepFNDanalysisMode = 1 Then
             Dim dLineLoadDrawingScaleForCaps As Double = MyStartX
             Dim dLineLoadDrawingScaleForCaps2 As Double = myendx
-            LateralPileDrawing.DrawingSettings.DrawLateralAnalysisResultsPileCaps(g, iStage, AppState.MemberFlags, dsProj, Me.HitIndex, Me.HitColumn, 26, 25, Project3D.DesignSections(nSection), dLineLoadDrawingScaleForCaps, dLineLoadDrawingScaleForCaps2, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
+            LateralPileDrawing.DrawingSettings.DrawLateralAnalysisResultsPileCaps(g, iStage, AppState.MemberFlags, dsProj, Me.HitIndex, Me.HitColumn, 26, 25, CountryLookup.Project3D.DesignSections(nSection), dLineLoadDrawingScaleForCaps, dLineLoadDrawingScaleForCaps2, LateralPileDrawing.DrawingSettings.BaseUnitIndex)
 
-            If Project3D.DesignSections(nSection).IsCalculated Then
+            If CountryLookup.Project3D.DesignSections(nSection).IsCalculated Then
                 Try
 
                     Dim DrawingLegendWidth As Double = 160 'the width necessary to draw the legend
                     'get the maximum width for the maxmom and maxshear
-                    If Project3D.DesignSections(nSection).Footings.Count > 0 Then DrawingLegendWidth = Math.Max(DrawingLegendWidth, 22 * Project3D.DesignSections(nSection).Footings(0).Thickness)
+                    If CountryLookup.Project3D.DesignSections(nSection).Footings.Count > 0 Then DrawingLegendWidth = Math.Max(DrawingLegendWidth, 22 * CountryLookup.Project3D.DesignSections(nSection).Footings(0).Thickness)
                     Dim ColorLegendPositionX As Double = 0
                     Dim ColorLegendPositionY As Double = 0
-                    Dim caplegendwidth As Double = Project3D.DesignSections(nSection).ReturnResultDrawScalePileCaps(AppState.ActiveLayer, DrawingLegendWidth, ColorLegendPositionX, ColorLegendPositionY)
+                    Dim caplegendwidth As Double = CountryLookup.Project3D.DesignSections(nSection).ReturnResultDrawScalePileCaps(AppState.ActiveLayer, DrawingLegendWidth, ColorLegendPositionX, ColorLegendPositionY)
                     Dim ColorLegendIntervalY As Double = 40 * (dLineLoadDrawingScaleForCaps + dLineLoadDrawingScaleForCaps2)
 
                     Dim dActLegendPosY As Integer
 
 
-                    For Each F As FootingModule.Footing In Project3D.DesignSections(nSection).Footings
+                    For Each F As FootingModule.Footing In CountryLookup.Project3D.DesignSections(nSection).Footings
                         dActLegendPosY = Me.HitColumn + (dsProj.Ymax - F.BaseElevation - F.Thickness / 22) * dsProj.YScale
                         If AppState.ActiveLayer = 19 Then dActLegendPosY = Me.HitColumn + (dsProj.Ymax - F.BaseElevation) * dsProj.YScale
                         F.DrawCapResults2Dsection(iStage, ColorLegendIntervalY, g, Me.HitIndex, Me.HitColumn, dsProj, AppState.ShowMeshLines, AppState.ActiveLayer, caplegendwidth, dActLegendPosY)
@@ -579,7 +579,7 @@ Partial Public Class FormMainNew
         'draw the legend for the general assumption table
         Try
             If AppState.ShowHingeSymbols = True Then
-                SummaryTableBuilder.Draw_GeneralAssumptionTableOnSide(g, iStage, Project3D.DesignSections(nSection), MySoilLayerLegendPosition.X, MySoilLayerLegendY, MySoilLayerLegendWidth, MySoilLayerLegendHeight, GeneralLegendFont, SideTableFont, True, Color.Yellow)
+                SummaryTableBuilder.Draw_GeneralAssumptionTableOnSide(g, iStage, CountryLookup.Project3D.DesignSections(nSection), MySoilLayerLegendPosition.X, MySoilLayerLegendY, MySoilLayerLegendWidth, MySoilLayerLegendHeight, GeneralLegendFont, SideTableFont, True, Color.Yellow)
             End If
         Catch ex As Exception
 
@@ -587,25 +587,25 @@ Partial Public Class FormMainNew
 
         'draw the legend for the soil code table
         Try
-            If Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True And Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = False Then
+            If CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Use = True And CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes = False Then
                 MySoilLayerLegendY += 5
 
 
-                SummaryTableBuilder.Draw_SoilCodeTableOnSide(g, SoilCodeDefaults.Columns(Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Index), Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Case, MySoilLayerLegendPosition.X, MySoilLayerLegendY, 45, MySoilLayerLegendHeight, GeneralLegendFont, SideTableFont, True, Color.Yellow, Project3D.DesignSections(nSectionCur), iStage)
+                SummaryTableBuilder.Draw_SoilCodeTableOnSide(g, SoilCodeDefaults.Columns(CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Index), CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).SoilCode_Case, MySoilLayerLegendPosition.X, MySoilLayerLegendY, 45, MySoilLayerLegendHeight, GeneralLegendFont, SideTableFont, True, Color.Yellow, CountryLookup.Project3D.DesignSections(nSectionCur), iStage)
 
                 MySoilLayerLegendY += (MySoilLayerLegendHeight + 7) * 66 + 42
             End If
 
 
-            If Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes Then
+            If CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).UseMultipleCodes Then
                 Dim MyUserCodeCount As Integer = 0
-                For c As Integer = 0 To Project3D.DesignSections(nSection).Stages(iStage).MultCode.Count - 1
-                    If Project3D.DesignSections(nSection).Stages(iStage).Mult_Codes(c) Then MyUserCodeCount += 1
+                For c As Integer = 0 To CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).MultCode.Count - 1
+                    If CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).Mult_Codes(c) Then MyUserCodeCount += 1
                 Next
                 MySoilLayerLegendY += 5
 
 
-                SummaryTableBuilder.Draw_UserSoilCodeTableOnSide(g, Project3D.DesignSections(nSection).Stages(iStage).MultCode, SoilCodeDefaults.ColumnList, MySoilLayerLegendPosition.X, MySoilLayerLegendY, 44, MySoilLayerLegendHeight, GeneralLegendFont, SideTableFont, True, Color.Yellow, Project3D.DesignSections(nSectionCur))
+                SummaryTableBuilder.Draw_UserSoilCodeTableOnSide(g, CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).MultCode, SoilCodeDefaults.ColumnList, MySoilLayerLegendPosition.X, MySoilLayerLegendY, 44, MySoilLayerLegendHeight, GeneralLegendFont, SideTableFont, True, Color.Yellow, CountryLookup.Project3D.DesignSections(nSectionCur))
                 MySoilLayerLegendY += ((MySoilLayerLegendHeight + 7) * 66 + 42)
             End If
 
@@ -615,12 +615,12 @@ Partial Public Class FormMainNew
 
         'draw table of soil properties
         Try
-            If Project3D.DesignSections(nSectionD).UseCustomLineMode Then
+            If CountryLookup.Project3D.DesignSections(nSectionD).UseCustomLineMode Then
 
-                If AppState.HasUnsavedChanges AndAlso Not (Project3D.DesignSections(nSectionD).Stages(iStage).IsCalculated And AppState.ShowProgress) Then
+                If AppState.HasUnsavedChanges AndAlso Not (CountryLookup.Project3D.DesignSections(nSectionD).Stages(iStage).IsCalculated And AppState.ShowProgress) Then
                     Dim CustomSoilLineTableX = Me.HitIndex + 42
                     Dim CustomSoilLineTableY = Me.HitColumn + 21
-                    Select Case Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition
+                    Select Case CountryLookup.Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition
                         Case 1
                             CustomSoilLineTableX = Me.HitIndex + (dsData.Right - dsData.Left) * dsProj.XScale - 85
                         Case 2
@@ -629,14 +629,14 @@ Partial Public Class FormMainNew
                         Case 3
                             CustomSoilLineTableY = Me.HitColumn + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
                     End Select
-                    Project3D.DesignSections(nSectionD).SurfaceLines(0).DrawSoilPropertyTable(g, Project3D.DesignSections(nSectionD), iStage, CustomSoilLineTableX, CustomSoilLineTableY, Project3D.DesignSections(nSectionD).ProjectInfo, dsProj, SoilCodeFont, Color.Yellow, Project3D.Legend)
+                    CountryLookup.Project3D.DesignSections(nSectionD).SurfaceLines(0).DrawSoilPropertyTable(g, CountryLookup.Project3D.DesignSections(nSectionD), iStage, CustomSoilLineTableX, CustomSoilLineTableY, CountryLookup.Project3D.DesignSections(nSectionD).ProjectInfo, dsProj, SoilCodeFont, Color.Yellow, CountryLookup.Project3D.Legend)
 
                 End If
             Else
-                If AppState.HasUnsavedChanges And Not (Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition < 0) Then
+                If AppState.HasUnsavedChanges And Not (CountryLookup.Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition < 0) Then
                     Dim CustomSoilLineTableX = Me.HitIndex + 45
                     Dim CustomSoilLineTableY = Me.HitColumn + 21
-                    Select Case Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition
+                    Select Case CountryLookup.Project3D.DesignSections(nSectionD).CustomSoilLineTablePosition
                         Case 0
                             CustomSoilLineTableX = Me.HitIndex + 21
                             CustomSoilLineTableY = Me.HitColumn - 76
@@ -648,7 +648,7 @@ Partial Public Class FormMainNew
                         Case 3
                             CustomSoilLineTableY = Me.HitColumn + (dsData.Top - dsData.Bottom) * dsProj.YScale - 85
                     End Select
-                    SurfaceLineModule.DrawSoilPropertyTableBoring(g, Project3D.DesignSections(nSectionD), iStage, CustomSoilLineTableX, CustomSoilLineTableY, Project3D.DesignSections(nSectionD).ProjectInfo, dsProj, SoilCodeFont, Color.Yellow, Project3D.Borings, Project3D.Legend)
+                    SurfaceLineModule.DrawSoilPropertyTableBoring(g, CountryLookup.Project3D.DesignSections(nSectionD), iStage, CustomSoilLineTableX, CustomSoilLineTableY, CountryLookup.Project3D.DesignSections(nSectionD).ProjectInfo, dsProj, SoilCodeFont, Color.Yellow, CountryLookup.Project3D.Borings, CountryLookup.Project3D.Legend)
                 End If
 
             End If
@@ -669,11 +669,11 @@ Partial Public Class FormMainNew
 
         'draw the section name on the graph, if entered
         Try
-            If Not (Project3D.DesignSections(nSection).LinkToDesignSection) Then
-                SummaryTableBuilder.DrawSectionName(g, MyWidthAvailable, MyHeight, Me.HitIndex, Me.HitColumn, Project3D.DesignSections(nSection).Name, FontTab4)
+            If Not (CountryLookup.Project3D.DesignSections(nSection).LinkToDesignSection) Then
+                SummaryTableBuilder.DrawSectionName(g, MyWidthAvailable, MyHeight, Me.HitIndex, Me.HitColumn, CountryLookup.Project3D.DesignSections(nSection).Name, FontTab4)
             Else
-                MyDegOfUnitySummary = Project3D.DesignSections(nSection).Name
-                MyDegOfUnitySummary &= " Linked to " & Project3D.DesignSections(Project3D.DesignSections(nSection).LinkIndex).Name & "."
+                MyDegOfUnitySummary = CountryLookup.Project3D.DesignSections(nSection).Name
+                MyDegOfUnitySummary &= " Linked to " & CountryLookup.Project3D.DesignSections(CountryLookup.Project3D.DesignSections(nSection).LinkIndex).Name & "."
                 SummaryTableBuilder.DrawSectionName(g, MyWidthAvailable, MyHeight, Me.HitIndex, Me.HitColumn, MyDegOfUnitySummary, FontTab4)
 
             End If
@@ -687,11 +687,11 @@ Partial Public Class FormMainNew
         'draw result legends
         Try
             If AppState.ShowWeldMarks Then
-                If (Project3D.DesignSections(nSection).Stages(iStage).IsCalculated And Project3D.DesignSections(nSection).IsCalculated) Then
+                If (CountryLookup.Project3D.DesignSections(nSection).Stages(iStage).IsCalculated And CountryLookup.Project3D.DesignSections(nSection).IsCalculated) Then
                     Dim DSSnapLegendListAllPermAnchors As Boolean = ListAllItems
                     Dim DSSnapLegendOnSide_TempTable As Integer = 0
                     If AppState.MemberFlags(74) And AppState.ShowHingeSymbols Then DSSnapLegendOnSide_TempTable = Me.Width - dsProj.XScale * (dsProj.Xmax - dsProj.Xmin) - Me.HitIndex
-                    SummaryTableBuilder.DrawDesignSectionResultLegend(g, dsProj, Me.HitIndex, Me.HitColumn, MySoilLayerLegendPosition.X, AppState.MemberFlags, AppState.GroundLayers, True, GeneralLegendFont, DSSnapLegendListAllPermAnchors, DSSnapLegendOnSide_TempTable, Project3D.DesignSections(nSection))
+                    SummaryTableBuilder.DrawDesignSectionResultLegend(g, dsProj, Me.HitIndex, Me.HitColumn, MySoilLayerLegendPosition.X, AppState.MemberFlags, AppState.GroundLayers, True, GeneralLegendFont, DSSnapLegendListAllPermAnchors, DSSnapLegendOnSide_TempTable, CountryLookup.Project3D.DesignSections(nSection))
                 End If
             End If
         Catch ex As Exception
@@ -702,7 +702,7 @@ Partial Public Class FormMainNew
 
         Try
             If DeepCommandManager.IsActive("57774") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Black)
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
             End If
         Catch ex As Exception
@@ -711,7 +711,7 @@ Partial Public Class FormMainNew
 
         Try
             If DeepCommandManager.IsActive("58633") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Black)
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
             End If
         Catch ex As Exception
@@ -720,7 +720,7 @@ Partial Public Class FormMainNew
 
         Try
             If DeepCommandManager.IsActive("57580") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Blue)
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Blue)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Blue)
             End If
         Catch ex As Exception
@@ -729,7 +729,7 @@ Partial Public Class FormMainNew
 
         Try
             If DeepCommandManager.IsActive("62576") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Blue)
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Blue)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Blue)
             End If
         Catch ex As Exception
@@ -738,7 +738,7 @@ Partial Public Class FormMainNew
 
         Try
             If DeepCommandManager.IsActive("63196") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Black)
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
             End If
         Catch ex As Exception
@@ -747,7 +747,7 @@ Partial Public Class FormMainNew
 
         Try
             If DeepCommandManager.IsActive("63687") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Black)
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Black)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Black)
             End If
         Catch ex As Exception
@@ -756,7 +756,7 @@ Partial Public Class FormMainNew
 
         Try
             If DeepCommandManager.IsActive("59834") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Red)
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Red)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Red)
             End If
         Catch ex As Exception
@@ -765,7 +765,7 @@ Partial Public Class FormMainNew
 
         Try
             If DeepCommandManager.IsActive("61647") And Me.CachedStageIndex > 0 And AppState.IsSymmetric Then
-                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, Project3D.DesignSections(nSectionD), Color.Red)
+                SummaryTableBuilder.DrawExcavate(g, AppState.NodalLoads, AppState.NodalDisplacements, iStage, Me.HitIndex, Me.HitColumn, dsProj, dsData, CountryLookup.Project3D.DesignSections(nSectionD), Color.Red)
                 TempLineDraw(g, dsProj, Me.HitIndex, Me.HitColumn, Pens.Red)
             End If
         Catch ex As Exception
@@ -773,7 +773,7 @@ Partial Public Class FormMainNew
         End Try
 
         Try
-            DrawTemporaryItems(g, Project3D.DesignSections(nSectionD), iStage, dsProj, Me.HitIndex, Me.HitColumn, Me.DetectionScaleX, Me.DetectionScale)
+            DrawTemporaryItems(g, CountryLookup.Project3D.DesignSections(nSectionD), iStage, dsProj, Me.HitIndex, Me.HitColumn, Me.DetectionScaleX, Me.DetectionScale)
         Catch ex As Exception
 
         End Try
@@ -782,12 +782,12 @@ Partial Public Class FormMainNew
         'selected excavation
         If Me._isDirty = False Then
             Try
-                PathDetection.DrawSelectedPaths(g, Project3D.DesignSections(MyDSsectionIndex), nSection, iStage, Color.Cyan)
+                PathDetection.DrawSelectedPaths(g, CountryLookup.Project3D.DesignSections(MyDSsectionIndex), nSection, iStage, Color.Cyan)
             Catch ex As Exception
 
             End Try
         End If
-        Project3D.DesignSections(nSectionCur).IsPrecast = False
+        CountryLookup.Project3D.DesignSections(nSectionCur).IsPrecast = False
         Me._isDirty = False
 
 

@@ -23,8 +23,8 @@ Partial Public Class FormMainNew
         Dim MM As Double
         Dim dl As Double
         Dim a As Double
-        Dim ProjectCScurrentSection = Project3D.DesignSections(nSectionCur).b
-        Dim iDS As Integer = GetMyDSparent(Project3D.DesignSections, iDS)
+        Dim ProjectCScurrentSection = MOD_3D_Project.Project3D.DesignSections(nSectionCur).b
+        Dim iDS As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, iDS)
         SummaryTableBuilder.PrimaryLabel = TextDecoder.Decode("", 63269)
         Dim relink As Boolean
         If DeepCommandManager.IsActive(CommandString.select_Tool) Then
@@ -32,123 +32,123 @@ Partial Public Class FormMainNew
                 str = "Find nearest point " & vbCr & vbCr
                 str = str & "OK for change, Cancel for undo"
                 If ActionCode >= 0 Then '<---ActionCode was assigned in MouseDown event
-                    If IsCalculated Then
+                    If UnitConversions.IsCalculated Then
                         If MsgBox(str, 1, "Attention") <> 1 Then
                             ActionCode = -1 : RedrawPending = False : Exit Sub
                         Else
-                            Dim nspectemp = Project3D.DesignSections(iDS).Stages
+                            Dim nspectemp = MOD_3D_Project.Project3D.DesignSections(iDS).Stages
                             ResetCalculated(nspectemp, ProjectCScurrentSection, True)
                         End If
                     End If
                     Select Case ActionCode
                         Case 1 : relink = True
                         Case 2
-                            If ItemIndex > 0 And ItemIndex < Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface.GetUpperBound(0) Then
-                                If MouseX < Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface(ItemIndex - 1).X Or MouseX > Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface(ItemIndex + 1).X Then
+                            If ItemIndex > 0 And ItemIndex < MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface.GetUpperBound(0) Then
+                                If MouseX < MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface(ItemIndex - 1).X Or MouseX > MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface(ItemIndex + 1).X Then
                                     Exit Select
                                 Else
-                                    Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface(ItemIndex).X = MouseX
+                                    MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface(ItemIndex).X = MouseX
                                     relink = True
                                 End If
                             End If
 
-                            Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface(ItemIndex).Y = MouseY
-                            AdjustSurfaceLoads(Project3D.DesignSections(iDS))
+                            MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).LeftSurface(ItemIndex).Y = MouseY
+                            SummaryTableBuilder.AdjustSurfaceLoads(MOD_3D_Project.Project3D.DesignSections(iDS))
                             relink = True
                         Case 4
 
                             DZ = MouseY - StartY
                             Select Case SubItemIndex - BinaryResources.GetInt(176)
                                 Case 0
-                                    If MouseX <> Project3D.DesignSections(iDS).u(ItemIndex).X Then
-                                        If Not (Project3D.DesignSections(iDS).u(ItemIndex).oen.Type = BinaryResources.GetInt(15) _
-                                        Or Project3D.DesignSections(iDS).u(ItemIndex).oen.Type = BinaryResources.GetInt(16)) Then
-                                            dl = Math.Sqrt(Math.Pow((MouseX - Project3D.DesignSections(iDS).u(ItemIndex).X), 2) + Math.Pow((MouseY - Project3D.DesignSections(iDS).u(ItemIndex).Z), 2))
-                                            a = FindAnglefromX(MouseX, MouseY, Project3D.DesignSections(iDS).u(ItemIndex).X, Project3D.DesignSections(iDS).u(ItemIndex).Z) - BinaryResources.GetDouble(10)
+                                    If MouseX <> MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).X Then
+                                        If Not (MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).oen.Type = BinaryResources.GetInt(15) _
+                                        Or MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).oen.Type = BinaryResources.GetInt(16)) Then
+                                            dl = Math.Sqrt(Math.Pow((MouseX - MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).X), 2) + Math.Pow((MouseY - MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).Z), 2))
+                                            a = FindAnglefromX(MouseX, MouseY, MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).X, MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).Z) - BinaryResources.GetDouble(10)
                                             a *= BinaryResources.GetDouble(194)
-                                            DZ = Project3D.DesignSections(iDS).u(ItemIndex).Lfree + Project3D.DesignSections(iDS).u(ItemIndex).Lfix
-                                            Project3D.DesignSections(iDS).u(ItemIndex).oen.Lfree *= dl / DZ
-                                            Project3D.DesignSections(iDS).u(ItemIndex).oen.Lfix *= dl / DZ
-                                            Project3D.DesignSections(iDS).u(ItemIndex).oen.Angle = a
+                                            DZ = MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).Lfree + MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).Lfix
+                                            MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).oen.Lfree *= dl / DZ
+                                            MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).oen.Lfix *= dl / DZ
+                                            MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).oen.Angle = a
                                             relink = True
                                         End If
                                     End If
                                 Case 1
-                                    If Not (Project3D.DesignSections(iDS).u(ItemIndex).oen.Type = BinaryResources.GetInt(15) _
-                                    Or Project3D.DesignSections(iDS).u(ItemIndex).oen.Type = BinaryResources.GetInt(16)) Then
-                                        dl = -Project3D.DesignSections(iDS).u(ItemIndex).Lfree * Math.Cos(Project3D.DesignSections(iDS).u(ItemIndex).Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) ' projection of length free along global x
-                                        MM = MouseX - Project3D.DesignSections(iDS).u(ItemIndex).X ' length of projection along X
+                                    If Not (MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).oen.Type = BinaryResources.GetInt(15) _
+                                    Or MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).oen.Type = BinaryResources.GetInt(16)) Then
+                                        dl = -MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).Lfree * Math.Cos(MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) ' projection of length free along global x
+                                        MM = MouseX - MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).X ' length of projection along X
                                         If dl = 0 Then
                                         Else
-                                            Project3D.DesignSections(iDS).u(ItemIndex).oen.Lfree = Project3D.DesignSections(iDS).u(ItemIndex).Lfree * MM / dl ' imposed length free * ratio imposed X / calculated x
-                                            If Project3D.DesignSections(iDS).u(ItemIndex).Lfree < 0 Then
-                                                Project3D.DesignSections(iDS).u(ItemIndex).oen.Angle = Project3D.DesignSections(iDS).u(ItemIndex).Angle + BinaryResources.GetDouble(90)
-                                                If Project3D.DesignSections(iDS).u(ItemIndex).Angle >= BinaryResources.GetDouble(719) Then
-                                                    Project3D.DesignSections(iDS).u(ItemIndex).oen.Angle += BinaryResources.GetDouble(720)
+                                            MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).oen.Lfree = MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).Lfree * MM / dl ' imposed length free * ratio imposed X / calculated x
+                                            If MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).Lfree < 0 Then
+                                                MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).oen.Angle = MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).Angle + BinaryResources.GetDouble(90)
+                                                If MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).Angle >= BinaryResources.GetDouble(719) Then
+                                                    MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).oen.Angle += BinaryResources.GetDouble(720)
                                                 End If
-                                                Project3D.DesignSections(iDS).u(ItemIndex).oen.Lfree = Math.Abs(Project3D.DesignSections(iDS).u(ItemIndex).Lfree)
+                                                MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).oen.Lfree = Math.Abs(MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).Lfree)
                                             End If
                                         End If
 
                                         relink = True
                                     End If
                                 Case 2
-                                    Project3D.DesignSections(iDS).u(ItemIndex).oen.Z += DZ
+                                    MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).oen.Z += DZ
                                     relink = True
                                 Case 3
-                                    Project3D.DesignSections(iDS).u(ItemIndex).oen.Z = MouseY
+                                    MOD_3D_Project.Project3D.DesignSections(iDS).u(ItemIndex).oen.Z = MouseY
                                     relink = True
 
                             End Select
 
                         Case 5
-                            If Not Project3D.DesignSections(iDS).r(ItemIndex).IsOnWall Then
-                                Project3D.DesignSections(iDS).r(ItemIndex).X = MouseX
+                            If Not MOD_3D_Project.Project3D.DesignSections(iDS).r(ItemIndex).IsOnWall Then
+                                MOD_3D_Project.Project3D.DesignSections(iDS).r(ItemIndex).X = MouseX
                                 relink = True
                             End If
-                            For nStage = 0 To Project3D.DesignSections(iDS).Stages.Count - 1 ' nStage is a counter
+                            For nStage = 0 To MOD_3D_Project.Project3D.DesignSections(iDS).Stages.Count - 1 ' nStage is a counter
 
-                                Project3D.DesignSections(iDS).r(ItemIndex).Z(nStage) = MouseY
+                                MOD_3D_Project.Project3D.DesignSections(iDS).r(ItemIndex).Z(nStage) = MouseY
                             Next
-                            AdjustSurfaceLoads(Project3D.DesignSections(iDS))
+                            SummaryTableBuilder.AdjustSurfaceLoads(MOD_3D_Project.Project3D.DesignSections(iDS))
 
                             relink = True
 
                         Case 6
 
-                            Project3D.DesignSections(iDS).Surcharges(ItemIndex).SetX(SubItemIndex, MouseX)
-                            If Project3D.DesignSections(iDS).Surcharges(ItemIndex).X2 < Project3D.DesignSections(iDS).Surcharges(ItemIndex).X1 Then
-                                Project3D.DesignSections(iDS).Surcharges(ItemIndex).Swap_Surcharge_Points()
+                            MOD_3D_Project.Project3D.DesignSections(iDS).Surcharges(ItemIndex).SetX(SubItemIndex, MouseX)
+                            If MOD_3D_Project.Project3D.DesignSections(iDS).Surcharges(ItemIndex).X2 < MOD_3D_Project.Project3D.DesignSections(iDS).Surcharges(ItemIndex).X1 Then
+                                MOD_3D_Project.Project3D.DesignSections(iDS).Surcharges(ItemIndex).Swap_Surcharge_Points()
                             End If
-                            For nStage = 0 To Project3D.DesignSections(iDS).Stages.Count - 1 ' nStage is a counter
+                            For nStage = 0 To MOD_3D_Project.Project3D.DesignSections(iDS).Stages.Count - 1 ' nStage is a counter
 
-                                Project3D.DesignSections(iDS).Surcharges(ItemIndex).SetZ(SubItemIndex, MouseY, ProjectCScurrentSection)
+                                MOD_3D_Project.Project3D.DesignSections(iDS).Surcharges(ItemIndex).SetZ(SubItemIndex, MouseY, ProjectCScurrentSection)
                             Next
-                            AdjustSurfaceLoads(Project3D.DesignSections(iDS))
+                            SummaryTableBuilder.AdjustSurfaceLoads(MOD_3D_Project.Project3D.DesignSections(iDS))
                             relink = True
 
                         Case 7
                             If ItemIndex = 0 Then
-                                Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.Z = MouseY
-                                Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.Type = BinaryResources.GetInt(3)
+                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.Z = MouseY
+                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.Type = BinaryResources.GetInt(3)
 
                                 relink = True
                             ElseIf ItemIndex = 1 Then
-                                Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.a = MouseY
-                                Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.Type = BinaryResources.GetInt(3)
+                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.a = MouseY
+                                MOD_3D_Project.Project3D.DesignSections(iDS).Stages(ProjectCScurrentSection).WaterData.Type = BinaryResources.GetInt(3)
 
                                 relink = True
                             End If
 
                         Case 8
-                            Project3D.Borings(Project3D.DesignSections(iDS).BoringIndex).X = MouseX
+                            MOD_3D_Project.Project3D.Borings(MOD_3D_Project.Project3D.DesignSections(iDS).BoringIndex).X = MouseX
                         Case 9
 
                         Case 10
 
                     End Select
                     If relink Then
-                        ExamineAllLinks(iDS, Project3D.DesignSections)
+                        SummaryTableBuilder.ExamineAllLinks(iDS, MOD_3D_Project.Project3D.DesignSections)
                     End If
                     If RedrawPending Then
                         RedrawPending = False

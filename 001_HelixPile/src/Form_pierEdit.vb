@@ -12,8 +12,8 @@ Public Class Form_pierEdit
         Me.PierTabs.SelectTab(0)
         Dim sectionColumn As DataGridViewComboBoxColumn
         sectionColumn = SectionsGrid.Columns(3)
-        For i = 0 To NonHelicalSections.Count - 1
-            sectionColumn.Items.Add(NonHelicalSections(i).ID)
+        For i = 0 To CountryLookup.NonHelicalSections.Count - 1
+            sectionColumn.Items.Add(CountryLookup.NonHelicalSections(i).ID)
         Next
         sectionColumn = SectionsGrid.Columns(2)
         sectionColumn.Items.Add("CE30")
@@ -70,8 +70,8 @@ Public Class Form_pierEdit
         Dim sectionColumn As DataGridViewComboBoxColumn
         sectionColumn = SectionsGrid.Columns(3)
         sectionColumn.Items.Clear()
-        For i = 0 To NonHelicalSections.Count - 1
-            sectionColumn.Items.Add(NonHelicalSections(i).GenerateName())
+        For i = 0 To CountryLookup.NonHelicalSections.Count - 1
+            sectionColumn.Items.Add(CountryLookup.NonHelicalSections(i).GenerateName())
         Next
     End Sub
 

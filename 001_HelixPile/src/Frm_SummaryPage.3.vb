@@ -39,7 +39,7 @@ Partial Public Class FRM_SummaryPage
     Private Sub listDS_ItemChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SectionSelector.SelectionChangeCommitted
         Try
             Me._designSectionIndex = Me.SectionSelector.SelectedIndex
-            Dim section As DesignSection = ModelInfo.DesignSections(Me._designSectionIndex)
+            Dim section As SummaryTableBuilder.DesignSection = ModelInfo.DesignSections(Me._designSectionIndex)
             Try
                 Me.CapsSelector.Items.Clear()
                 For i As Integer = 0 To section.Footings.Count - 1 Step 1

@@ -28,17 +28,17 @@ Public Class GeotextileStoneCol
         ParametrizationConcreteSection()
     End Sub
     Public Overrides Function CheckMaterialIndexes()
-        SectionId = Math.Min(SectionId, Project3D.StoneColumnSections.Count - NumericConstants.GetInt(0))
+        SectionId = Math.Min(SectionId, MOD_3D_Project.Project3D.StoneColumnSections.Count - NumericConstants.GetInt(0))
     End Function
 
     Public Overrides Function getE()
-        Dim soilindex As Integer = Project3D.StoneColumnSections(SectionId).c.StageProperties(NumericConstants.GetInt(1)).SoilIndex
-        Return Project3D.by(soilindex).E
+        Dim soilindex As Integer = MOD_3D_Project.Project3D.StoneColumnSections(SectionId).c.StageProperties(NumericConstants.GetInt(1)).SoilIndex
+        Return MOD_3D_Project.Project3D.by(soilindex).E
     End Function
     Public Overrides Function getI(Optional percentage As Single = 1, Optional previousSectionId As Integer = 0, Optional isNonPrismatic As Boolean = False)
         Ieq = NumericConstants.GetDouble(10) * Diameter ^ NumericConstants.GetDouble(15) / NumericConstants.GetDouble(244)
         If isNonPrismatic Then
-            Dim d3 As Single = percentage * (Diameter - Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z) + Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z
+            Dim d3 As Single = percentage * (Diameter - MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z) + MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z
             Return NumericConstants.GetDouble(10) * d3 ^ NumericConstants.GetDouble(15) / NumericConstants.GetDouble(244)
         End If
         Return Ieq
@@ -46,7 +46,7 @@ Public Class GeotextileStoneCol
     Public Overrides Function getA(Optional Isplugged As Boolean = False, Optional percentage As Single = 1, Optional previousSectionId As Integer = 0, Optional isNonPrismatic As Boolean = False)
         Aeq = NumericConstants.GetDouble(10) * Diameter ^ NumericConstants.GetDouble(11) / NumericConstants.GetDouble(15)
         If isNonPrismatic Then
-            Dim d3 As Single = percentage * (Diameter - Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z) + Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z
+            Dim d3 As Single = percentage * (Diameter - MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z) + MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z
             Return NumericConstants.GetDouble(10) * d3 ^ NumericConstants.GetDouble(11) / NumericConstants.GetDouble(15)
         End If
         Return Aeq
@@ -54,7 +54,7 @@ Public Class GeotextileStoneCol
     Public Overrides Function getAbearing(Optional Isplugged As Boolean = False, Optional percentage As Single = 1, Optional previousSectionId As Integer = 0, Optional isNonPrismatic As Boolean = False)
         Aeq = NumericConstants.GetDouble(10) * Diameter ^ NumericConstants.GetDouble(11) / NumericConstants.GetDouble(15)
         If isNonPrismatic Then
-            Dim d3 As Single = percentage * (Diameter - Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z) + Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z
+            Dim d3 As Single = percentage * (Diameter - MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z) + MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z
             Return NumericConstants.GetDouble(10) * d3 ^ NumericConstants.GetDouble(11) / NumericConstants.GetDouble(15)
         End If
         Return Aeq
@@ -62,7 +62,7 @@ Public Class GeotextileStoneCol
 
     Public Overrides Function getOmega(Optional ByRef tampered = False, Optional ByRef previousSectionid = 0, Optional ByRef Li = 0)
         If tampered Then
-            Return NumericConstants.GetDouble(194) * Math.Atan((Project3D.StoneColumnSections(previousSectionid).Diameter * Project3D.GeneralInfo.z - Diameter) / NumericConstants.GetDouble(11) / (GeneralInfo().z * Li))
+            Return NumericConstants.GetDouble(194) * Math.Atan((MOD_3D_Project.Project3D.StoneColumnSections(previousSectionid).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z - Diameter) / NumericConstants.GetDouble(11) / (MOD_3D_Project.GeneralInfo().z * Li))
         Else
             Return NumericConstants.GetInt(1)
         End If
@@ -82,8 +82,8 @@ Public Class GeotextileStoneCol
 
     End Function
     Function getMass()
-        Dim v = NumericConstants.GetDouble(10) * ((Diameter * Project3D.GeneralInfo.z) ^ NumericConstants.GetDouble(11) / NumericConstants.GetDouble(15)) * Project3D.by(Project3D.StoneColumnSections(SectionId).c.StageProperties(NumericConstants.GetInt(1)).SoilIndex).gt
-        Return v / DesignSections(NumericConstants.GetInt(1)).Water.g
+        Dim v = NumericConstants.GetDouble(10) * ((Diameter * MOD_3D_Project.Project3D.GeneralInfo.z) ^ NumericConstants.GetDouble(11) / NumericConstants.GetDouble(15)) * MOD_3D_Project.Project3D.by(MOD_3D_Project.Project3D.StoneColumnSections(SectionId).c.StageProperties(NumericConstants.GetInt(1)).SoilIndex).gt
+        Return v / MOD_3D_Project.DesignSections(NumericConstants.GetInt(1)).Water.g
     End Function
     Public Overrides Function getExternalMaterial()
         Return NumericConstants.GetInt(3)
@@ -91,28 +91,28 @@ Public Class GeotextileStoneCol
     Public Overrides Function getD(Optional percentage As Single = 1, Optional previousSectionId As Integer = 0, Optional isNonPrismatic As Boolean = False)
 
         If isNonPrismatic Then
-            Return CSng(percentage * (Diameter - Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z) + Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z)
+            Return CSng(percentage * (Diameter - MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z) + MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z)
         End If
         Return Diameter
     End Function
     Public Overrides Function getDside(Optional percentage As Single = 1, Optional previousSectionId As Integer = 0, Optional ISNONPRISMATIC As Boolean = False)
 
         If ISNONPRISMATIC Then
-            Return CSng(percentage * (Diameter - Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z) + Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z)
+            Return CSng(percentage * (Diameter - MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z) + MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z)
         End If
         Return Diameter
     End Function
     Public Function getDsideWiz(ByRef nonhelicalsections As List(Of Object), Optional percentage As Single = 1, Optional previousSectionId As Integer = 0, Optional ISNONPRISMATIC As Boolean = False)
 
         If ISNONPRISMATIC Then
-            Return CSng(percentage * (Diameter - Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z) + Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z)
+            Return CSng(percentage * (Diameter - MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z) + MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z)
         End If
         Return Diameter
     End Function
     Public Overrides Function getPerimeter(Optional percentage As Single = 1, Optional previousSectionId As Integer = 0, Optional isNonPrismatic As Boolean = False)
         Dim perimeter_ As Single = NumericConstants.GetDouble(10) * Diameter
         If isNonPrismatic Then
-            Dim d3 As Single = percentage * (Diameter - Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z) + Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z
+            Dim d3 As Single = percentage * (Diameter - MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z) + MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z
             Return NumericConstants.GetDouble(10) * d3
         End If
         Return perimeter_
@@ -147,9 +147,9 @@ Public Class GeotextileStoneCol
         SideGraphics.define(illustration, illustration.BackColor, NumericConstants.GetInt(0) <> 0, mybuffer)
 
         If isNonPrismatic Then
-            SideGraphics.inputDrawdata(Lall, DL, Li, Diameter * GeneralInfo.x, pointofAxis, scaleX, scaleY, NumericConstants.GetInt(0) <> 0, Project3D.StoneColumnSections(previousSectionId).Diameter * Project3D.GeneralInfo.z * GeneralInfo.x)
+            SideGraphics.inputDrawdata(Lall, DL, Li, Diameter * MOD_3D_Project.GeneralInfo.x, pointofAxis, scaleX, scaleY, NumericConstants.GetInt(0) <> 0, MOD_3D_Project.Project3D.StoneColumnSections(previousSectionId).Diameter * MOD_3D_Project.Project3D.GeneralInfo.z * MOD_3D_Project.GeneralInfo.x)
         Else
-            SideGraphics.inputDrawdata(Lall, DL, Li, Diameter * GeneralInfo.x, pointofAxis, scaleX, scaleY, NumericConstants.GetInt(1) <> 0, NumericConstants.GetInt(1))
+            SideGraphics.inputDrawdata(Lall, DL, Li, Diameter * MOD_3D_Project.GeneralInfo.x, pointofAxis, scaleX, scaleY, NumericConstants.GetInt(1) <> 0, NumericConstants.GetInt(1))
         End If
         SideGraphics.Draw()
 
@@ -158,7 +158,7 @@ Public Class GeotextileStoneCol
         x.WriteStartElement(StringResources.Decode("", 61108))
         x.WriteAttributeString(StringResources.Decode("", 62016), ID)
         x.WriteElementString(StringResources.Decode("", 58329), SectionType)
-        x.WriteElementString(StringResources.Decode("", 60238), Project3D.GeneralInfo.UnitSystem)
+        x.WriteElementString(StringResources.Decode("", 60238), MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
         x.WriteElementString(StringResources.Decode("", 61775), Name)
         x.WriteElementString(StringResources.Decode("", 60730), Diameter)
         x.WriteElementString(StringResources.Decode("", 63289), Ieq)
@@ -231,7 +231,7 @@ Public Class GeotextileStoneCol
         ElseIf Type = NumericConstants.GetInt(3) Then
             Return " Geotextile Stone Column"
         ElseIf Type = NumericConstants.GetInt(2) Then
-            Return " Geotextile Stone Column D=" & Diameter & GeneralInfo().d
+            Return " Geotextile Stone Column D=" & Diameter & MOD_3D_Project.GeneralInfo().d
 
         End If
 
@@ -270,7 +270,7 @@ Public Class GeotextileStoneCol
     Public Overloads Function SectionVertices(xc, yc, zc, thetax, thetay, thetaz)
         ' calculates the vertices data
         Dim vertices As Single() = New Single(numVertex - 1) {}
-        Dim b As Double = Diameter * GeneralInfo.x
+        Dim b As Double = Diameter * MOD_3D_Project.GeneralInfo.x
         For i = NumericConstants.GetInt(0) To NumericConstants.GetInt(77)
             vertices(NumericConstants.GetInt(2) * (i - NumericConstants.GetInt(0))) = xc + b / NumericConstants.GetDouble(11) * Math.Cos(i / NumericConstants.GetDouble(135) * NumericConstants.GetDouble(11) * NumericConstants.GetDouble(10))
             vertices(NumericConstants.GetInt(2) * (i - NumericConstants.GetInt(0)) + NumericConstants.GetInt(0)) = yc + b / NumericConstants.GetDouble(11) * Math.Sin(i / NumericConstants.GetDouble(135) * NumericConstants.GetDouble(11) * NumericConstants.GetDouble(10))
@@ -343,7 +343,7 @@ Public Class GeotextileStoneCol
     Public Function SectionWireVertices(xc, yc, zc, thetax, thetay, thetaz, offset)
         ' calculates the vertices data
         Dim vertices As Single() = New Single(numVertex - 1) {}
-        Dim b As Double = Diameter * GeneralInfo.x + offset / NumericConstants.GetInt(3)
+        Dim b As Double = Diameter * MOD_3D_Project.GeneralInfo.x + offset / NumericConstants.GetInt(3)
         For i = NumericConstants.GetInt(0) To NumericConstants.GetInt(77)
             vertices(NumericConstants.GetInt(2) * (i - NumericConstants.GetInt(0))) = xc + b / NumericConstants.GetDouble(11) * Math.Cos(i / NumericConstants.GetDouble(135) * NumericConstants.GetDouble(11) * NumericConstants.GetDouble(10))
             vertices(NumericConstants.GetInt(2) * (i - NumericConstants.GetInt(0)) + NumericConstants.GetInt(0)) = yc + b / NumericConstants.GetDouble(11) * Math.Sin(i / NumericConstants.GetDouble(135) * NumericConstants.GetDouble(11) * NumericConstants.GetDouble(10))

@@ -360,7 +360,7 @@ Partial Module MOD_Helical
             On Error GoTo Whoa
             ReturnPYmultiliers.P = 1 : ReturnPYmultiliers.Y = 1
             Dim zDist As Double
-            zDist = StressPointDistanceFromPileStart(Me, pst, iP)
+            zDist = MOD_PileSettlementAnalysis.StressPointDistanceFromPileStart(Me, pst, iP)
             ReturnPYmultiliers = DS.Stages(MyN).HelicalSettings.LateralAssume.ReturnPYmultsAtDepth(zDist)
 Whoa:
         End Function
@@ -394,7 +394,7 @@ Whoa:
             Dim i, ils As Integer
 
             If IsHelical() Then
-                L = StressPointDistanceFromStart(isp, SP)
+                L = MOD_PileSettlementAnalysis.StressPointDistanceFromStart(isp, SP)
                 ' If no section contains L, ils stays 0 and the first section is used.
                 For i = 1 To Me.Li.Count
                     If Me.Li(i - 1).isWithIn(L) Then
@@ -560,7 +560,7 @@ Whoa:
                     D = ModMain.NonHelicalSections(Me.Li(iSec).NonHelicalIndex).getDside * MyI.ConvDX
 
                 Case Is = 2
-                    D = Project3D.StoneColumnSections(Me.Li(iSec).NonHelicalIndex).D
+                    D = MOD_3D_Project.Project3D.StoneColumnSections(Me.Li(iSec).NonHelicalIndex).D
 
             End Select
             Return D
@@ -594,7 +594,7 @@ Whoa:
                     D = Db
 
                 Case Is = 2
-                    D = Project3D.StoneColumnSections(Me.Li(iSec).NonHelicalIndex).D
+                    D = MOD_3D_Project.Project3D.StoneColumnSections(Me.Li(iSec).NonHelicalIndex).D
 
             End Select
             Return D

@@ -170,7 +170,7 @@ Module ItemLineModel
         Public Sub WriteToXML(ByRef w As System.Xml.XmlWriter, ByRef ID As String)
             w.WriteStartElement(TextDecoder.Decode("", 61903))
             w.WriteAttributeString(TextDecoder.Decode("", 60505), ID)
-            WriteStringListToXML(w, TextDecoder.Decode("", 63727), CATEGORY, TextDecoder.Decode("", 57570))
+            XmlStore.WriteStringListToXML(w, TextDecoder.Decode("", 63727), CATEGORY, TextDecoder.Decode("", 57570))
             w.WriteElementString(TextDecoder.Decode("", 61645), NAME)
             w.WriteElementString(TextDecoder.Decode("", 57734), TAG)
             w.WriteElementString(TextDecoder.Decode("", 60075), PurposeType)
@@ -196,7 +196,7 @@ Module ItemLineModel
                     Case TextDecoder.Decode("", 57422)
                         TAG = xn.InnerText
                     Case TextDecoder.Decode("", 58759)
-                        ReadStringListFromXML(xn, CATEGORY)
+                        XmlStore.ReadStringListFromXML(xn, CATEGORY)
                     Case TextDecoder.Decode("", 63363)
                         Dim NewSeg As New ItemLineSegment(False)
                         NewSeg.ReadXML(xn.ChildNodes)
@@ -761,7 +761,7 @@ Module ItemLineModel
                 ic = ic + 1 : Item.WriteToXML(w, ic, "Items")
             Next
             w.WriteElementString("MyColor", MyColor.ToArgb)
-            WriteIntegerListToXML(w, "DeactivatedStages", ActiveStages, "Stage")
+            XmlStore.WriteIntegerListToXML(w, "DeactivatedStages", ActiveStages, "Stage")
             w.WriteElementString("HasInstallDate", HasInstallDate)
             w.WriteElementString("HasRemoveDate", HasRemoveDate)
             w.WriteElementString("DateInstalled", Me.DateInstalled.ToOADate)
@@ -804,7 +804,7 @@ Module ItemLineModel
                         NewItem.ReadFromXML(xn.ChildNodes)
                         Items.Add(NewItem)
                     Case "DeactivatedStages"
-                        ReadIntegerListFromXML(xn, Me.ActiveStages)
+                        XmlStore.ReadIntegerListFromXML(xn, Me.ActiveStages)
                     Case "HasInstallDate"
                         HasInstallDate = xn.InnerText
                     Case "HasRemoveDate"

@@ -201,7 +201,7 @@ Friend Module LineLoads
             End If
 
             If _ver >= 32.22 Then
-                Me.ElasticityEquation = CInt(GetTextToCharNew(a, jj, "˚"c))
+                Me.ElasticityEquation = CInt(UnitConversions.GetTextToCharNew(a, jj, "˚"c))
             Else
                 Me.ElasticityEquation = 0
             End If
@@ -293,7 +293,7 @@ Friend Module LineLoads
             w.WriteAttributeString("ID", ID)
 
             w.WriteElementString("Name", name)
-            WriteBooleanArrayToXM(w, "IsActive", IsActive, "T")
+            XmlStore.WriteBooleanArrayToXM(w, "IsActive", IsActive, "T")
 
             w.WriteElementString("IsOnWall", IsOnWall)
             w.WriteElementString("IsSurface", IsSurface)
@@ -302,9 +302,9 @@ Friend Module LineLoads
             w.WriteElementString("Xkeepback", KeepBackX)
             w.WriteElementString("X", XPosition)
 
-            WriteDoubleArrayToXM(w, "Z", ZPositions, "Z")
-            WriteDoubleArrayToXM(w, "Px", PxLoads, "Px")
-            WriteDoubleArrayToXM(w, "Pz", PzLoads, "Pz")
+            XmlStore.WriteDoubleArrayToXM(w, "Z", ZPositions, "Z")
+            XmlStore.WriteDoubleArrayToXM(w, "Px", PxLoads, "Px")
+            XmlStore.WriteDoubleArrayToXM(w, "Pz", PzLoads, "Pz")
             w.WriteElementString("WallIndex", WallIndex)
             w.WriteElementString("Type", Type)
             w.WriteElementString("ElasticityEquation", ElasticityEquation)
@@ -316,16 +316,16 @@ Friend Module LineLoads
                 Select Case n.LocalName
 
                     Case "Name" : name = n.InnerText
-                    Case "IsActive" : ReadBooleanArrayFromXML(n, IsActive)
+                    Case "IsActive" : XmlStore.ReadBooleanArrayFromXML(n, IsActive)
                     Case "IsOnWall" : IsOnWall = CBool(n.InnerText)
                     Case "IsSurface" : IsSurface = CBool(n.InnerText)
                     Case "IsElastic" : IsElastic = CBool(n.InnerText)
                     Case "KeepBehindWall" : KeepBehindWall = CBool(n.InnerText)
                     Case "Xkeepback" : KeepBackX = CDbl(n.InnerText)
                     Case "X" : XPosition = CDbl(n.InnerText)
-                    Case "Z" : ReadDoubleArrayFromXML(n, ZPositions)
-                    Case "Px" : ReadDoubleArrayFromXML(n, PxLoads)
-                    Case "Pz" : ReadDoubleArrayFromXML(n, PzLoads)
+                    Case "Z" : XmlStore.ReadDoubleArrayFromXML(n, ZPositions)
+                    Case "Px" : XmlStore.ReadDoubleArrayFromXML(n, PxLoads)
+                    Case "Pz" : XmlStore.ReadDoubleArrayFromXML(n, PzLoads)
                     Case "WallIndex" : WallIndex = CInt(n.InnerText)
                     Case "Type" : Type = CInt(n.InnerText)
                     Case "ElasticityEquation" : ElasticityEquation = CInt(n.InnerText)

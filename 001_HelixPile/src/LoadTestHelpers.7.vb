@@ -2,26 +2,26 @@ Partial Module LoadTestHelpers
     Private Sub CleanupMergedLoadTests(ByRef Project As CountryLookup.ProjectModel)
         Try
             ' Check if LoadTestRecords exists and has elements
-            If LoadTestRecords() Is Nothing OrElse LoadTestRecords().Length = 0 Then Return
+            If CountryLookup.LoadTestRecords() Is Nothing OrElse CountryLookup.LoadTestRecords().Length = 0 Then Return
 
             ' Create a dictionary to track original indices to new indices
             Dim indexMapping As New Dictionary(Of Integer, Integer)
             Dim newLoadTests As New List(Of LoadTestModule.LoadTestData)
 
             ' Find valid load tests (not containing "Rezervoar" in name)
-            For i = 0 To LoadTestRecords().GetUpperBound(0)
-                If LoadTestRecords(i) IsNot Nothing AndAlso
-                   Not LoadTestRecords(i).Name.ToUpper.Contains("REZERVOAR") Then
+            For i = 0 To CountryLookup.LoadTestRecords().GetUpperBound(0)
+                If CountryLookup.LoadTestRecords(i) IsNot Nothing AndAlso
+                   Not CountryLookup.LoadTestRecords(i).Name.ToUpper.Contains("REZERVOAR") Then
                     ' This load test is valid - add to new collection and update mapping
                     indexMapping(i) = newLoadTests.Count
-                    newLoadTests.Add(LoadTestRecords(i))
-                    Console.WriteLine($"Keeping load test at index {i}, new index will be {newLoadTests.Count - 1}, name: {LoadTestRecords(i).Name}")
+                    newLoadTests.Add(CountryLookup.LoadTestRecords(i))
+                    Console.WriteLine($"Keeping load test at index {i}, new index will be {newLoadTests.Count - 1}, name: {CountryLookup.LoadTestRecords(i).Name}")
                 Else
                     ' Skip this load test (containing "Rezervoar" in name)
                     ' Don't add to mapping, we'll handle invalid references later
                     indexMapping(i) = -1
-                    If LoadTestRecords(i) IsNot Nothing Then
-                        Console.WriteLine($"Skipping load test at index {i} with name containing ""Rezervoar"": {LoadTestRecords(i).Name}")
+                    If CountryLookup.LoadTestRecords(i) IsNot Nothing Then
+                        Console.WriteLine($"Skipping load test at index {i} with name containing ""Rezervoar"": {CountryLookup.LoadTestRecords(i).Name}")
                     End If
                 End If
             Next
@@ -77,7 +77,7 @@ Partial Module LoadTestHelpers
 
                         ' Update settlement data from the referenced load test
                         ds.Stages(j).GeneralInfo.Settlement_Ymax =
-                        LoadTestRecords(newIndex).ReturnMaxY(BinaryResources.GetDouble(60))
+                        CountryLookup.LoadTestRecords(newIndex).ReturnMaxY(BinaryResources.GetDouble(60))
 
                         Console.WriteLine(String.Format("Updated stage {1} in section {0} from load test index {2} to {3}", i, j, originalIndex, newIndex))
                     Else
@@ -100,20 +100,20 @@ Partial Module LoadTestHelpers
     Private Sub CleanupLateralLoadTests(ByVal indexMapping As Dictionary(Of Integer, Integer),
                                     ByRef Project As CountryLookup.ProjectModel)
         Try
-            If LoadTestRecordsLat() Is Nothing OrElse LoadTestRecordsLat().Length <= 0 Then Return
+            If CountryLookup.LoadTestRecordsLat() Is Nothing OrElse CountryLookup.LoadTestRecordsLat().Length <= 0 Then Return
 
             ' Create a list to hold valid lateral load tests
             Dim newLoadTestsLat As New List(Of LoadTestModule.LoadTestData)
 
             ' Check each lateral load test
-            For i = 0 To LoadTestRecordsLat().GetUpperBound(0)
+            For i = 0 To CountryLookup.LoadTestRecordsLat().GetUpperBound(0)
                 ' Skip null entries or tests with "Rezervoar" in name
-                If LoadTestRecordsLat(i) IsNot Nothing AndAlso
-               Not LoadTestRecordsLat(i).Name.ToUpper.Contains("REZERVOAR") Then
-                    newLoadTestsLat.Add(LoadTestRecordsLat(i))
-                    Console.WriteLine($"Keeping lateral load test at index {i}, new index will be {newLoadTestsLat.Count - 1}, name: {LoadTestRecordsLat(i).Name}")
-                ElseIf LoadTestRecordsLat(i) IsNot Nothing Then
-                    Console.WriteLine($"Removing lateral load test at index {i} with ""Rezervoar"" in name: {LoadTestRecordsLat(i).Name}")
+                If CountryLookup.LoadTestRecordsLat(i) IsNot Nothing AndAlso
+               Not CountryLookup.LoadTestRecordsLat(i).Name.ToUpper.Contains("REZERVOAR") Then
+                    newLoadTestsLat.Add(CountryLookup.LoadTestRecordsLat(i))
+                    Console.WriteLine($"Keeping lateral load test at index {i}, new index will be {newLoadTestsLat.Count - 1}, name: {CountryLookup.LoadTestRecordsLat(i).Name}")
+                ElseIf CountryLookup.LoadTestRecordsLat(i) IsNot Nothing Then
+                    Console.WriteLine($"Removing lateral load test at index {i} with ""Rezervoar"" in name: {CountryLookup.LoadTestRecordsLat(i).Name}")
                 End If
             Next
 
@@ -180,13 +180,13 @@ Partial Module LoadTestHelpers
                     Dim NonHelicalSec As List(Of Object) = ImportPilotNonHelicalSectionFixed(Project, PILOT, newPile, Project.Borings(1), PilotBoringIndex, AddNonHelicalToTheStart)
 
                     'Then, I will add the helical sections
-                    Dim numSections_Start As Integer = NonHelicalSections().Count - 1
+                    Dim numSections_Start As Integer = CountryLookup.NonHelicalSections().Count - 1
 
-                    NonHelicalSections().AddRange(NonHelicalSec)
+                    CountryLookup.NonHelicalSections().AddRange(NonHelicalSec)
 
-                    Dim numSections_End As Integer = NonHelicalSections().Count - 1
+                    Dim numSections_End As Integer = CountryLookup.NonHelicalSections().Count - 1
 
-                    Dim NonHelicalSectionIndex As Integer = NonHelicalSections().Count - 1 'For the last uncasingrd segment
+                    Dim NonHelicalSectionIndex As Integer = CountryLookup.NonHelicalSections().Count - 1 'For the last uncasingrd segment
 
                     newPile.Pile.X = BinaryResources.GetDouble(8)
 

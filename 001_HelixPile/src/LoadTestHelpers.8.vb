@@ -263,7 +263,7 @@ Partial Module LoadTestHelpers
                 If project3D.et IsNot Nothing AndAlso MyBoring.et.Length > 0 Then
                     Dim additionalLateraladditionalCompressionIndices As New List(Of Integer)
 
-                    For ii As Integer = 0 To LoadTestRecordsLat().GetUpperBound(0)
+                    For ii As Integer = 0 To CountryLookup.LoadTestRecordsLat().GetUpperBound(0)
                         If MyBoring.et(ii) IsNot Nothing Then
                             'and the pile ID matches the current pile
                             If CDbl(MyBoring.et(ii).d) = pileRecord.ID OrElse IsExactPileMatch(MyBoring.et(ii).Name, pileRecord.ID) Then

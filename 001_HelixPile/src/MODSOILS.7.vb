@@ -18,7 +18,7 @@ Partial Module MODsoils
         x.WriteElementString("Description", s.Description)
         ' The unit system comes from the project, not from the soil. The numbers below are tagged
         ' with whatever unit system the project has at save time.
-        x.WriteElementString("UnitSystem", Project3D.GeneralInfo.UnitSystem)
+        x.WriteElementString("UnitSystem", MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
 
         ' Non-string values are passed to WriteElementString(String, String) and converted to text
         ' implicitly. Integer to String is a narrowing conversion, so this relies on Option Strict

@@ -112,7 +112,7 @@ Module MOD_CPT_GermanCodes
 			Dim mult As Double = 1
 			If MyI.UnitSystem <> 2 Then
 				'metric is already kpa adjust to kPa
-				mult = DetermineUnitConvertorStress(MyI.UnitSystem, 2)
+				mult = ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 2)
 				lQC *= mult
 			End If
 
@@ -131,7 +131,7 @@ Module MOD_CPT_GermanCodes
 			Dim mult As Double = 1
 			If MyI.UnitSystem <> 2 Then
 				'metric is already kpa adjust to kPa
-				mult = DetermineUnitConvertorStress(MyI.UnitSystem, 2)
+				mult = ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 2)
 				lQC *= mult
 			End If
 
@@ -150,7 +150,7 @@ Module MOD_CPT_GermanCodes
 			Dim mult As Double = 1
 			If MyI.UnitSystem <> 2 Then
 				'metric is already kpa adjust to kPa
-				mult = DetermineUnitConvertorStress(MyI.UnitSystem, 2)
+				mult = ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 2)
 				lQC *= mult
 			End If
 
@@ -169,7 +169,7 @@ Module MOD_CPT_GermanCodes
 			Dim mult As Double = 1
 			If MyI.UnitSystem <> 2 Then
 				'metric is already kpa adjust to kPa
-				mult = DetermineUnitConvertorStress(MyI.UnitSystem, 2)
+				mult = ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 2)
 				lQC *= mult
 			End If
 
@@ -188,7 +188,7 @@ Module MOD_CPT_GermanCodes
 			Dim mult As Double = 1
 			If MyI.UnitSystem <> 2 Then
 				'metric is already kpa adjust to kPa
-				mult = DetermineUnitConvertorStress(MyI.UnitSystem, 2)
+				mult = ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 2)
 				lQC *= mult
 			End If
 
@@ -567,7 +567,7 @@ Module MOD_CPT_GermanCodes
 			Dim mult As Double = 1
 			If MyI.UnitSystem <> 2 Then
 				'metric is already kpa adjust to kPa
-				mult = DetermineUnitConvertorStress(MyI.UnitSystem, 2)
+				mult = ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 2)
 				lQC *= mult
 			End If
 
@@ -594,7 +594,7 @@ Module MOD_CPT_GermanCodes
 			Dim mult As Double = 1
 			If MyI.UnitSystem <> 2 Then
 				'metric is already kpa adjust to kPa
-				mult = DetermineUnitConvertorStress(MyI.UnitSystem, 2)
+				mult = ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 2)
 				lqc *= mult
 			End If
 
@@ -619,7 +619,7 @@ Module MOD_CPT_GermanCodes
 			Dim mult As Double = 1
 			If MyI.UnitSystem <> 2 Then
 				'metric is already kpa adjust to kPa
-				mult = DetermineUnitConvertorStress(MyI.UnitSystem, 2)
+				mult = ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 2)
 				lcu *= mult
 			End If
 
@@ -649,7 +649,7 @@ Module MOD_CPT_GermanCodes
 			Dim mult As Double = 1
 			If MyI.UnitSystem <> 2 Then
 				'metric is already kpa adjust to kPa
-				mult = DetermineUnitConvertorStress(MyI.UnitSystem, 2)
+				mult = ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 2)
 				lcu *= mult
 			End If
 

@@ -55,9 +55,9 @@ Module MOD_CPTprofiler
             Next
 
 
-            Dim B1(u) As Boring
+            Dim B1(u) As BoringHelpers.Boring
             For i As Integer = 0 To u
-                B1(i) = New Boring(False)
+                B1(i) = New BoringHelpers.Boring(False)
                 B1(i).MyLayers.Clear()
                 B1(i).Name = c(i).Name
                 ' Placeholder top layer at the ground elevation, ahead of the CPT layers.
@@ -227,9 +227,9 @@ Module MOD_CPTprofiler
                 Next
                 If Not IsFound Then
                     ' set design section for new CPTs
-                    ADD_DesignSection(DS, False)
+                    MOD_DesignSection.ADD_DesignSection(DS, False)
                     ' The new section is read as the last element of DS after ADD_DesignSection.
-                    Dim ds1 As DesignSection
+                    Dim ds1 As MOD_DesignSection.DesignSection
                     ds1 = DS(DS.GetUpperBound(0))
                     ds1.BoringIndex = oldC + 1 + i2 ' boring index
                     ds1.CPTindex = i2 ' cpt index
@@ -520,8 +520,8 @@ Module MOD_CPTprofiler
 
                         Dim mySPT As Double = C.Samples(i).MeanN60
                         ' Applying equations
-                        Dim PL As Double = EstimatePLfromSPT(mySPT, MyI.UnitSystem, nType)
-                        CPt1.SL.Bond = BondEstimate * Soil_EST_BondPL_Bustamante(PL, MyI.UnitSystem, R)
+                        Dim PL As Double = MODsoils.EstimatePLfromSPT(mySPT, MyI.UnitSystem, nType)
+                        CPt1.SL.Bond = BondEstimate * MODsoils.Soil_EST_BondPL_Bustamante(PL, MyI.UnitSystem, R)
                         CPt1.StartDepth = C.Samples(i).StartDepth
                         CPt1.EndDepth = C.Samples(i).EndDepth
                         '     
@@ -671,7 +671,7 @@ Module MOD_CPTprofiler
                     End If
                 End If
             End If
-            ResetSoilsToRankine(SLC.AverageSL)
+            MODsoils.ResetSoilsToRankine(SLC.AverageSL)
             Return SLC
         End Function
 

@@ -289,11 +289,11 @@ Module MOD_DCP
             Dim MySL As New Soil
             Dim MyU As Integer
             Dim E, G, LA As Double
-            Dim MYWEL As Double = Water_EL(MyN, X, DS1)
-            Dim MYW As Double = Water_U(MyN, DS1.Stages(MyN).Water, X, EL, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
+            Dim MYWEL As Double = MODwater.Water_EL(MyN, X, DS1)
+            Dim MYW As Double = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
             ' Effective stress at EL. It is recomputed per sample only when
             ' OptConsiderSressChanges is set; otherwise every sample uses this first value.
-            Dim MySVE As Double = SVE(MyN, X, EL, MYWEL, MYW, MyB, False, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
+            Dim MySVE As Double = ModMain.SVE(MyN, X, EL, MYWEL, MYW, MyB, False, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
             Dim EcumV, GmodCum, rEURcum As Double
             Dim WPos, WNeg As Double
             Dim NSPTminimum As Double = 1000000000.0#
@@ -303,18 +303,18 @@ Module MOD_DCP
             For i = 0 To ND
                 DEP(i) = DeltaZfirst + i * dDEP
                 N10(i) = GetN10atDepth(DEP(i))
-                MySL = SoilAt_XYZ(MyN, X, EL - i * dDEP, ST, MyB, MySoils, tempUserCode, False, DS1, UseCustomLineMode, False, False)
+                MySL = ModMain.SoilAt_XYZ(MyN, X, EL - i * dDEP, ST, MyB, MySoils, tempUserCode, False, DS1, UseCustomLineMode, False, False)
                 rEURcum += MySL.rEur
                 If OptConsiderSressChanges = True And i > 0 Then
-                    MYW = Water_U(MyN, DS1.Stages(MyN).Water, X, EL - i * dDEP, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
-                    MySVE = SVE(MyN, X, EL - i * dDEP, MYWEL, MYW, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
+                    MYW = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL - i * dDEP, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
+                    MySVE = ModMain.SVE(MyN, X, EL - i * dDEP, MYWEL, MYW, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
                 End If
 
-                E = SoilModel_ReturnE(MySL, MySVE, False)
+                E = MODsoils.SoilModel_ReturnE(MySL, MySVE, False)
 
                 If ST.HelicalSettings.Soil_EstimateE_FromSPT = True Then
                     ' Depth of EL below the ground surface, clamped at 0 for points above it.
-                    Dim ELLL As Double = Y_SurfaceGeneral(0, X, DS1)
+                    Dim ELLL As Double = ModMain.Y_SurfaceGeneral(0, X, DS1)
                     ELLL = ELLL - EL
                     ELLL = Math.Max(ELLL, 0)
                     E = P3.SPT_Records(DS1.SPTindex).SetElasticityAtElevation(ELLL, MySL, MySVE, tempUserCode)
@@ -327,12 +327,12 @@ Module MOD_DCP
                 LamN10(i) = SPA.Lamda_Ave(MySL.SoilType)
                 ' Unit bearing per sample = soil-type factor × N10 × SPA.Lamda.
                 Ed(i) = LamN10(i) * N10(i) * SPA.Lamda
-                MyXL.Add_ThreeParameterMultiply("q", "depth." & Math.Round(DEP(i), 3), Mod_Math.GREEK_Lamda, "soil", "N", "SPT", Mod_Math.GREEK_Lamda, "", Math.Round(LamN10(i), 3), Math.Round(N10(i), 3), Math.Round(SPA.Lamda, 4), Math.Round(Ed(i), 3), Project3D.GeneralInfo.UnitS)
+                MyXL.Add_ThreeParameterMultiply("q", "depth." & Math.Round(DEP(i), 3), Mod_Math.GREEK_Lamda, "soil", "N", "SPT", Mod_Math.GREEK_Lamda, "", Math.Round(LamN10(i), 3), Math.Round(N10(i), 3), Math.Round(SPA.Lamda, 4), Math.Round(Ed(i), 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
 
                 ' The user's cap replaces the estimate only when it is lower.
                 If SPA.UseQmax(MySL.SoilType) = True Then
                     If SPA.Qmax(MySL.SoilType) < Ed(i) Then
-                        MyXL.Add_SimpleEqual("q", "depth.SOIL", Math.Round(SPA.Qmax(MySL.SoilType), 3), Project3D.GeneralInfo.UnitS & " limited by user settings")
+                        MyXL.Add_SimpleEqual("q", "depth.SOIL", Math.Round(SPA.Qmax(MySL.SoilType), 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " limited by user settings")
                         Ed(i) = SPA.Qmax(MySL.SoilType)
                     End If
                 End If
@@ -342,8 +342,8 @@ Module MOD_DCP
                 ' estimate.
                 If PILETYPE = 6 Then
                     If (MySL.SoilType = 0 Or MySL.SoilType = 2) And MySL.PercentFines >= 0.0# And MySL.WellGradedPercent >= 0.0# Then
-                        Ed(i) = LoadReduc.FHWA_DDpiles_Qbearing_N60_SandsSilts(N10(i), Project3D.GeneralInfo, MySL)
-                        MyXL.Add_SimpleEqual("q", "depth", Math.Round(Ed(i), 3), Project3D.GeneralInfo.UnitS & " set according to FHWA GEC8 - Drilled-in-disp. piles")
+                        Ed(i) = LoadReduc.FHWA_DDpiles_Qbearing_N60_SandsSilts(N10(i), MOD_3D_Project.Project3D.GeneralInfo, MySL)
+                        MyXL.Add_SimpleEqual("q", "depth", Math.Round(Ed(i), 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " set according to FHWA GEC8 - Drilled-in-disp. piles")
                     End If
                 End If
 
@@ -388,7 +388,7 @@ Module MOD_DCP
             Dim MySL As New Soil
             Dim MyU As Integer
             Dim E, G, LA, ELLL As Double
-            Dim MYWEL As Double = Water_EL(MyN, X, DS1)
+            Dim MYWEL As Double = MODwater.Water_EL(MyN, X, DS1)
             Dim MYW As Double
             Dim MySVE As Double
             Dim Ecum, Gcum As Double
@@ -397,8 +397,8 @@ Module MOD_DCP
             Dim EcumV, GmodCum, rEURcum As Double
             Dim MySPTestimate As New DCP_TRM_DuctileN10
 
-            MyW = Water_U(MyN, DS1.Stages(MyN).Water, X, EL, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
-            MySVE = SVE(MyN, X, EL, MYWEL, MYW, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
+            MyW = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
+            MySVE = ModMain.SVE(MyN, X, EL, MYWEL, MYW, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
             ' Keeps the effective stress at EL before any per-sample update, for use in
             ' ReturnQult.
             CAP = MySVE
@@ -408,17 +408,17 @@ Module MOD_DCP
                 DEP(i) = DeltaZfirst + i * dDEP
                 N10(i) = GetN10atDepth(DEP(i))
 
-                MySL = SoilAt_XYZ(MyN, X, EL - i * dDEP, ST, MyB, MySoils, tempUserCode, False, DS1, UseCustomLineMode, True, False)
+                MySL = ModMain.SoilAt_XYZ(MyN, X, EL - i * dDEP, ST, MyB, MySoils, tempUserCode, False, DS1, UseCustomLineMode, True, False)
                 NSPT(i) = NSPT_FromDCP(MySL.SoilType, N10(i))
                 ' Sums rEur, not E, into EcumV; it becomes rEURave below.
                 EcumV += MySL.rEur
                 If OptConsiderSressChanges = True And i > 0 Then
-                    MyW = Water_U(MyN, DS1.Stages(MyN).Water, X, EL - i * dDEP, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
-                    MySVE = SVE(MyN, X, EL - i * dDEP, MYWEL, MyW, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
+                    MyW = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL - i * dDEP, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
+                    MySVE = ModMain.SVE(MyN, X, EL - i * dDEP, MYWEL, MyW, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
                 End If
 
-                E = SoilModel_ReturnE(MySL, MySVE, False)
-                Dim ELL As Double = Y_SurfaceGeneral(0, X, DS1)
+                E = MODsoils.SoilModel_ReturnE(MySL, MySVE, False)
+                Dim ELL As Double = ModMain.Y_SurfaceGeneral(0, X, DS1)
                 ' ELLL uses EL, not the sampled elevation, so it holds the same depth on every
                 ' pass.
                 ELLL = ELL - EL
@@ -623,7 +623,7 @@ L0:
             N101 = Math.Max(N101, 0.1)
             MyXL.Add_SimpleEqual("N", "10",
                                  Math.Round(N101, 0),
-                                 " at depth " & Math.Round(MyDepth1, 3) & GeneralInfo.UnitL)
+                                 " at depth " & Math.Round(MyDepth1, 3) & MOD_3D_Project.GeneralInfo.UnitL)
 
             'Translate DCP N10 to SPT value
 
@@ -650,7 +650,7 @@ L0:
             If MySL.SoilType <> 1 And MySL.SoilType <> 5 Then
 
                 MyXL.Add_SimpleEqual("N", "SPT", Math.Round(N101, 3),
-                                        " at depth " & Math.Round(MyDepth1, 3) & GeneralInfo.UnitL)
+                                        " at depth " & Math.Round(MyDepth1, 3) & MOD_3D_Project.GeneralInfo.UnitL)
 
                 If MySVE > 0.0# Then
                     Select Case MyEQ_TYPE
@@ -662,13 +662,13 @@ L0:
                             If MyI.UnitSystem <> 2 Then
                                 EneffCorrDCP = EneffCorrDCP * UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
                             End If
-                            N72 = Soil_EST_N60_LiaoWhitman(N101, MySVE, nEfficiency, Project3D.GeneralInfo.UnitSystem, EneffCorrDCP, MyXL)
+                            N72 = MODsoils.Soil_EST_N60_LiaoWhitman(N101, MySVE, nEfficiency, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem, EneffCorrDCP, MyXL)
                             'Estimate cohesion-less soil shear strength parameter % FA
-                            SetFrictionAtElevation = EstimateFrictionFromSPT(N72, MySVE, Project3D.GeneralInfo, IsRad)
+                            SetFrictionAtElevation = EstimateFrictionFromSPT(N72, MySVE, MOD_3D_Project.Project3D.GeneralInfo, IsRad)
 
                         Case 2
                             'Extrapolate Friction Angle from SPT Ftc Method
-                            SetFrictionAtElevation = EstimateFrictionFromSPT_Ftc(N101, MySVE, Project3D.GeneralInfo, IsRad, MyXL)
+                            SetFrictionAtElevation = MODsoils.EstimateFrictionFromSPT_Ftc(N101, MySVE, MOD_3D_Project.Project3D.GeneralInfo, IsRad, MyXL)
 
                         Case 3
                             'GEC 3 APPROPRIATE FOR DRIVEN CONIC PILES
@@ -676,11 +676,11 @@ L0:
 
                             Dim N72 As Double
                             Dim EneffCorr As Double = 100.0#
-                            N72 = Soil_EST_N60_LiaoWhitman(N101, MySVE, nEfficiency, Project3D.GeneralInfo.UnitSystem, EneffCorr, MyXL)
+                            N72 = MODsoils.Soil_EST_N60_LiaoWhitman(N101, MySVE, nEfficiency, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem, EneffCorr, MyXL)
 
-                            SetFrictionAtElevation = EstimateFrictionFromSPT_KullhawyChen_2007(N72, IsRad, MyXL)
+                            SetFrictionAtElevation = MODsoils.EstimateFrictionFromSPT_KullhawyChen_2007(N72, IsRad, MyXL)
                         Case 4
-                            SetFrictionAtElevation = Soil_EST_FR_Sand_Nspt(N101)
+                            SetFrictionAtElevation = MODsoils.Soil_EST_FR_Sand_Nspt(N101)
                             ' Silty sand (type 2) takes 85% of the sand correlation.
                             If MySL.SoilType = 2 Then SetFrictionAtElevation *= 0.85
 
@@ -691,7 +691,7 @@ L0:
                         Case 5
                             'SILT SAND
                             Dim IRF As Double
-                            IRF = Soil_EST_FR_Sand_Nspt(N101)
+                            IRF = MODsoils.Soil_EST_FR_Sand_Nspt(N101)
                             If MySL.SoilType = 2 Then IRF *= 0.85
 
                             If IsRad = True Then
@@ -700,8 +700,8 @@ L0:
 
                             Dim N72, FRFHWA, FRKC, MyF As Double
                             Dim EneffCorr As Double = 100.0#
-                            N72 = Soil_EST_N60_LiaoWhitman(N101, MySVE, nEfficiency, Project3D.GeneralInfo.UnitSystem, EneffCorr, MyXL)
-                            FRKC = EstimateFrictionFromSPT_KullhawyChen_2007(N72, IsRad, MyXL)
+                            N72 = MODsoils.Soil_EST_N60_LiaoWhitman(N101, MySVE, nEfficiency, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem, EneffCorr, MyXL)
+                            FRKC = MODsoils.EstimateFrictionFromSPT_KullhawyChen_2007(N72, IsRad, MyXL)
                             MyF = 0.4
                             ' Lower of the two estimates plus 40% of their gap. Example: 34° and
                             ' 30° give 30 + 0.4×4 = 31.6°.
@@ -709,7 +709,7 @@ L0:
                         Case 6
                             ' This estimator takes the opposite flag, so Not IsRad is passed on
                             ' purpose.
-                            SetFrictionAtElevation = Estimate_IGM_FrictionAngle_FHWA_1999(N60_NoDepthCorr, MySVE, Project3D.GeneralInfo, Not IsRad)
+                            SetFrictionAtElevation = MODsoils.Estimate_IGM_FrictionAngle_FHWA_1999(N60_NoDepthCorr, MySVE, MOD_3D_Project.Project3D.GeneralInfo, Not IsRad)
                     End Select
                     'user code check to modify friction angle
                     If tempUserCode.S(0).F_Fr <> 1.0# And tempUserCode.S(0).F_Fr > 0.0# Then
@@ -737,20 +737,20 @@ L0:
             If MySL.SoilType = 1 And N101 > 0.0# Then
                 'Estimate Cohesive soil strength parameters
                 MyXL.Add_SimpleEqual("Calculated N", "10",
-                                             Math.Round(N101, 3), " at depth " & Math.Round(MyDepth1, 3) & GeneralInfo.UnitL)
+                                             Math.Round(N101, 3), " at depth " & Math.Round(MyDepth1, 3) & MOD_3D_Project.GeneralInfo.UnitL)
 
                 N101 = NSPT_FromDCP(MySL.SoilType, N101)
 
                 MyXL.Add_SimpleEqual("Estimated N", "SPT",
-                                             Math.Round(N101, 3), " at depth " & Math.Round(MyDepth1, 3) & GeneralInfo.UnitL)
+                                             Math.Round(N101, 3), " at depth " & Math.Round(MyDepth1, 3) & MOD_3D_Project.GeneralInfo.UnitL)
 
-                SetUndrainedStrengthAtElevation = Soil_EST_Su_Nspt_KSF(N101, Project3D.GeneralInfo.UnitSystem, MyXL)
+                SetUndrainedStrengthAtElevation = MODsoils.Soil_EST_Su_Nspt_KSF(N101, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem, MyXL)
 
                 If tempUserCode.S(0).F_Su <> 1.0# Then
                     Dim SU As Double = SetUndrainedStrengthAtElevation
                     ' F_Su divides the base strength, and the step is logged with both values.
                     SetUndrainedStrengthAtElevation /= tempUserCode.S(0).F_Su
-                    MyXL.Add_TwoParameterFractionExtended("S", "u.des", "S", "u.Base", "", "FS", "SU", "", Math.Round(SetUndrainedStrengthAtElevation, 3), Project3D.GeneralInfo.UnitS, Math.Round(SU, 3), 0, 0, Math.Round(tempUserCode.S(0).F_Su, 3))
+                    MyXL.Add_TwoParameterFractionExtended("S", "u.des", "S", "u.Base", "", "FS", "SU", "", Math.Round(SetUndrainedStrengthAtElevation, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS, Math.Round(SU, 3), 0, 0, Math.Round(tempUserCode.S(0).F_Su, 3))
                 End If
             End If
         End Function
@@ -772,30 +772,30 @@ L0:
                 Case 0 'gravel
                     MYPF = 0.35
                     Dim ESPT As Double
-                    ESPT = Soil_EST_E_RandolphNSPT(MySPT, MYPF, Project3D.GeneralInfo.UnitSystem)
-                    EEL = Soil_EST_E_DApollonia1970(MySPT, Project3D.GeneralInfo.UnitSystem)
+                    ESPT = MODsoils.Soil_EST_E_RandolphNSPT(MySPT, MYPF, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
+                    EEL = MODsoils.Soil_EST_E_DApollonia1970(MySPT, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                     ' Gravel takes the lower of the two correlations.
                     SetElasticityAtElevation = Math.Min(ESPT, EEL)
                 Case 3 'sand gravel
-                    SetElasticityAtElevation = Soil_EST_E_BowlesSandGravel2(MySPT, Project3D.GeneralInfo.UnitSystem)
+                    SetElasticityAtElevation = MODsoils.Soil_EST_E_BowlesSandGravel2(MySPT, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Case 2 'silty sand
-                    SetElasticityAtElevation = Soil_EST_E_BowlesSiltySand(MySPT, Project3D.GeneralInfo.UnitSystem)
+                    SetElasticityAtElevation = MODsoils.Soil_EST_E_BowlesSiltySand(MySPT, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                     ' Blends by fines fraction. Example: 30% fines gives 0.3×Bowles +
                     ' 0.7×Randolph. At 0% or 100% fines the Bowles value stands alone.
                     If MySL.PercentFines > 0.0# And MySL.PercentFines < 100.0# Then
                         MYPF = 0.35
-                        Dim ESPT As Double = Soil_EST_E_RandolphNSPT(MySPT, MYPF, Project3D.GeneralInfo.UnitSystem)
-                        EEL = Soil_EST_E_DApollonia1970(MySPT, Project3D.GeneralInfo.UnitSystem)
+                        Dim ESPT As Double = MODsoils.Soil_EST_E_RandolphNSPT(MySPT, MYPF, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
+                        EEL = MODsoils.Soil_EST_E_DApollonia1970(MySPT, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                         Dim MyA As Double = ESPT
                         Dim PF As Double = MySL.PercentFines / 100.0#
                         SetElasticityAtElevation = SetElasticityAtElevation * PF + MyA * (1.0# - PF)
                     Else '100 percent clay, no fines, or 0 percent Fines use Sand and gravel
                     End If
                 Case 4 'sand
-                    SetElasticityAtElevation = Soil_EST_E_BowlesSandGravel1(MySPT, Project3D.GeneralInfo.UnitSystem)
+                    SetElasticityAtElevation = MODsoils.Soil_EST_E_BowlesSandGravel1(MySPT, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Case 1 'clay
                     MYPF = 0.4
-                    SetElasticityAtElevation = Soil_EST_E_RandolphNSPT(MySPT, MYPF, Project3D.GeneralInfo.UnitSystem)
+                    SetElasticityAtElevation = MODsoils.Soil_EST_E_RandolphNSPT(MySPT, MYPF, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Case 5
 
             End Select
@@ -817,18 +817,18 @@ L0:
                 Case 0 'gravel
                     MYPF = 0.35
                     Dim ESPT As Double
-                    ESPT = Soil_EST_E_RandolphNSPT(MySPT, MYPF, Project3D.GeneralInfo.UnitSystem)
-                    EEL = Soil_EST_E_DApollonia1970(MySPT, Project3D.GeneralInfo.UnitSystem)
+                    ESPT = MODsoils.Soil_EST_E_RandolphNSPT(MySPT, MYPF, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
+                    EEL = MODsoils.Soil_EST_E_DApollonia1970(MySPT, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                     SetElasticityFromSPT = Math.Min(ESPT, EEL)
                 Case 3 'sand gravel
-                    SetElasticityFromSPT = Soil_EST_E_BowlesSandGravel2(MySPT, Project3D.GeneralInfo.UnitSystem)
+                    SetElasticityFromSPT = MODsoils.Soil_EST_E_BowlesSandGravel2(MySPT, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Case 2 'silty sand
-                    SetElasticityFromSPT = Soil_EST_E_BowlesSiltySand(MySPT, Project3D.GeneralInfo.UnitSystem)
+                    SetElasticityFromSPT = MODsoils.Soil_EST_E_BowlesSiltySand(MySPT, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Case 4 'sand
-                    SetElasticityFromSPT = Soil_EST_E_BowlesSandGravel1(MySPT, Project3D.GeneralInfo.UnitSystem)
+                    SetElasticityFromSPT = MODsoils.Soil_EST_E_BowlesSandGravel1(MySPT, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Case 1 'clay
                     MYPF = 0.4
-                    SetElasticityFromSPT = Soil_EST_E_RandolphNSPT(MySPT, MYPF, Project3D.GeneralInfo.UnitSystem)
+                    SetElasticityFromSPT = MODsoils.Soil_EST_E_RandolphNSPT(MySPT, MYPF, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Case 5
 
             End Select
@@ -843,15 +843,15 @@ L0:
 
             Select Case MySL.SoilType
                 Case 0 'gravel
-                    MySL.kReese = Estimate_KreeseFromFrictionAngle(MySL.FR, 0.0#, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0.0#, MyU)
                 Case 3 'sand gravel
-                    MySL.kReese = Estimate_KreeseFromFrictionAngle(MySL.FR, 0.0#, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0.0#, MyU)
                 Case 2 'silty sand
-                    MySL.kReese = Estimate_KreeseFromFrictionAngle(MySL.FR, 0.0#, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0.0#, MyU)
                 Case 4 'sand
-                    MySL.kReese = Estimate_KreeseFromFrictionAngle(MySL.FR, 0.0#, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0.0#, MyU)
                 Case 1 'clay
-                    MySL.e50 = Estimate_e50_FromSu(MySL.Su, MyU)
+                    MySL.e50 = MODsoils.Estimate_e50_FromSu(MySL.Su, MyU)
                 Case 5
             End Select
 
@@ -885,16 +885,16 @@ L0:
             ' Minimum depth for the stress floor, given in one unit set and scaled by 0.3048 when
             ' UnitSystem > 1.
             MydNdz100 = 7.5
-            If GeneralInfo.UnitSystem > 1 Then MydNdz100 *= 0.3048
+            If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then MydNdz100 *= 0.3048
             Dim MyEL As Double
             ' Keeps the stress before the floor is applied, for the ratio below.
             MyEL = MySVEinitial
             ' The stress used is never less than unit weight × ConvG × that minimum depth.
-            MySVEinitial = Math.Max(MySVEinitial, (MySL.gd * GeneralInfo.ConvG) * MydNdz100)
-            SetOCRatElevation = Estimate_OCR_FrictionalSoils_Mayne_SPT(N60, MySL, MySVEinitial, Project3D.GeneralInfo)
+            MySVEinitial = Math.Max(MySVEinitial, (MySL.gd * MOD_3D_Project.GeneralInfo.ConvG) * MydNdz100)
+            SetOCRatElevation = MODsoils.Estimate_OCR_FrictionalSoils_Mayne_SPT(N60, MySL, MySVEinitial, MOD_3D_Project.Project3D.GeneralInfo)
 
             ' The N60 output is replaced by the corrected N1,60 only after OCR has been estimated.
-            N60 = SPT_N1_60(MySL, N60, MySVEinitial, Project3D.GeneralInfo)
+            N60 = MODsoils.SPT_N1_60(MySL, N60, MySVEinitial, MOD_3D_Project.Project3D.GeneralInfo)
             If MySVEcurrent <> MyEL Then
                 If MySVEcurrent > 0 And MyEL > 0.0# Then
                     ' Scales OCR by initial over current stress when both are positive and differ.

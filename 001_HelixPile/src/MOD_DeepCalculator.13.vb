@@ -162,7 +162,7 @@ Partial Module MOD_DeepCalculator
                     '2018 (CORRECTION: expression for surface)
                     If MyS.IsSurface = False Then
                         'determine elevation of ground surface at left or right location of strip surcharge
-                        ZP = Y_Surface(MyN, MyS.x(0), MyST)
+                        ZP = ModMain.Y_Surface(MyN, MyS.x(0), MyST)
                         ' Each end of a buried strip is checked against the ground surface at its
                         ' own x. A tolerance of 1/100 length unit lets an end that sits on the
                         ' surface pass. For example, with ground at 10.000, an end at 10.005 is
@@ -178,7 +178,7 @@ Partial Module MOD_DeepCalculator
                     End If
                     If MyS.IsSurface = False Then
                         'determine elevation of ground surface at left or right location of strip surcharge
-                        ZP = Y_Surface(MyN, MyS.x(1), MyST)
+                        ZP = ModMain.Y_Surface(MyN, MyS.x(1), MyST)
                         If MyS.z(1, MyN) > (ZP + 1 / 100) Then
                             If OptRecordXML = True Then
                                 MyXML.Add_SimpleText("Surcharge is above ground surface at " & Math.Round(ZP, 3) & P3.GeneralInfo.UnitL & ". Surcharge ignored.")
@@ -194,7 +194,7 @@ Partial Module MOD_DeepCalculator
                     If (S_X1 <= MyW.RES.x) Then
                         S_Z = MyW.RES.x
                         MyST.SurfaceL.GetUpperBound(0)
-                        Zsur = Y_Surface(S_Z, MyST)
+                        Zsur = ModMain.Y_Surface(S_Z, MyST)
                         P = 1.0
                         SGN = -1
                         If OptRecordXML = True Then
@@ -202,7 +202,7 @@ Partial Module MOD_DeepCalculator
                         End If
                     ElseIf (S_X1 >= MyW.RES.x + MyW.RES.W * 0.75) Then 'EXTENDS PAST RIGHT SIDE OF WALL SO USE RIGHT TYPE EQUATIONS
                         S_Z = MyW.RES.x + MyW.RES.W
-                        Zsur = Y_Surface(S_Z, MyST)
+                        Zsur = ModMain.Y_Surface(S_Z, MyST)
                         P = 1.0
                         SGN = 1
                         If OptRecordXML = True Then

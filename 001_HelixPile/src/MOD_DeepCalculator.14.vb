@@ -35,11 +35,11 @@ Partial Module MOD_DeepCalculator
             End If
             Try
                 ' Wall height is the surface elevation at the wall minus (Top - L).
-                HWall = Y_Surface(MyWinst.x, MyST) - (MyWinst.Top - MyWinst.L)
+                HWall = ModMain.Y_Surface(MyWinst.x, MyST) - (MyWinst.Top - MyWinst.L)
             Catch ex As Exception
             End Try
             Try
-                HWallR = Y_Surface(MyWinst.x + MyWinst.RES.W, MyST) - (MyWinst.Top - MyWinst.L)
+                HWallR = ModMain.Y_Surface(MyWinst.x + MyWinst.RES.W, MyST) - (MyWinst.Top - MyWinst.L)
             Catch ex As Exception
             End Try
             ' A failed or non-positive height falls back to 1, so HWallSide is always positive.
@@ -93,9 +93,9 @@ Partial Module MOD_DeepCalculator
                         ' past x(0).
                         For i = 1 To n
                             p2.X = x1 - dH
-                            p2.Y = Y_Surface(MyN, x1 - dH, MyST)
+                            p2.Y = ModMain.Y_Surface(MyN, x1 - dH, MyST)
                             p1.X = x1
-                            p1.Y = Y_Surface(MyN, x1, MyST)
+                            p1.Y = ModMain.Y_Surface(MyN, x1, MyST)
                             q2.X = MyS.Qx(0, MyN) + dQx * (x1 - MyS.x(0))
                             q2.Y = MyS.Qz(0, MyN) + dQy * (x1 - MyS.x(0))
                             ' The slice start at x1 - dH is passed as P1.
@@ -134,7 +134,7 @@ Partial Module MOD_DeepCalculator
                             x1 = MyS.x(0) + dH
                             For i = 1 To n
                                 p2.X = x1
-                                ySurfaceAtX = Y_Surface(MyN, x1, MyST)
+                                ySurfaceAtX = ModMain.Y_Surface(MyN, x1, MyST)
                                 p2.Y = MyS.z(0, MyN) + dQy * (x1 - MyS.x(0))
                                 ' Slices above the ground surface carry no load. A slice exactly
                                 ' on the surface is treated as a surface load, and one below it as
@@ -155,7 +155,7 @@ Partial Module MOD_DeepCalculator
                                 ' MyS.IsSurface is always False in this branch, so ySUR is
                                 ' refreshed on each slice as the depth of the slice start below
                                 ' the surface.
-                                If Not MyS.IsSurface Then ySUR = Y_SurfaceGeneral(MyN, p1.X, DS) - p1.Y
+                                If Not MyS.IsSurface Then ySUR = ModMain.Y_SurfaceGeneral(MyN, p1.X, DS) - p1.Y
                                 SH_StripLoad = SH_StripLoad + DH_StripLoad(q1, q2, p1, p2, P, v, IsSurface, ySUR, False, 0, 0, DS.ProjectInfo)
                                 p1 = p2
                                 q1 = q2
@@ -180,11 +180,11 @@ Partial Module MOD_DeepCalculator
                             Catch ex As Exception
                                 dQz = 0 'load inclination
                             End Try
-                            If Not MyS.IsSurface Then ySUR = Y_Surface(MyN, p1.X, MyST)
+                            If Not MyS.IsSurface Then ySUR = ModMain.Y_Surface(MyN, p1.X, MyST)
                             For y1 = MyS.z(0, MyN) + dH To MyS.z(1, MyN) Step dH
                                 p2.X = p1.X
                                 p2.Y = y1
-                                ySurfaceAtX = Y_Surface(MyN, p1.X, MyST)
+                                ySurfaceAtX = ModMain.Y_Surface(MyN, p1.X, MyST)
                                 ' Slices above the surface add nothing but still advance p1 and
                                 ' q1.
                                 If Not (ySurfaceAtX < p2.Y) Then
@@ -279,7 +279,7 @@ Partial Module MOD_DeepCalculator
             Dim DZ As Double, DX As Double, xC As Double, yC As Double, Bload As Double, Wload As Double
             Dim i1 As Double, i2 As Double, j1 As Double, j2 As Double
             Dim ss As Double, CentroidA As Double, CentroidYa As Double
-            Dim MyS As Surcharge, n As Integer
+            Dim MyS As MOD_Surcharges.Surcharge, n As Integer
             Dim MyN As Integer
             Dim Aload As Double, xcL As Double
             Try

@@ -429,7 +429,7 @@ EndSub:
 
             ' If the surface lookup fails, ZGWS stays 0 and is raised to 1 below.
             Try  'needed for hwall active
-                ZGWS = (Y_Surface(MyW.x, ST) - MyW.ReturnBottom)
+                ZGWS = (ModMain.Y_Surface(MyW.x, ST) - MyW.ReturnBottom)
             Catch ex As Exception
 
             End Try
@@ -485,7 +485,7 @@ EndSub:
                         If L(f).IsSurface = False Then
                             ' DS.LineLoads must be index-aligned with L. Tempd is the load's depth
                             ' below the ground at its own X.
-                            Tempd = Y_SurfaceGeneral(MyN, L(f).X, DS) - DS.LineLoads(f).Z(MyN)
+                            Tempd = ModMain.Y_SurfaceGeneral(MyN, L(f).X, DS) - DS.LineLoads(f).Z(MyN)
                         End If
 
                         Dim LineisSurface As Boolean = L(f).IsSurface

@@ -75,9 +75,9 @@ Partial Module MOD_DeepCalculator
                 Dim Ka As Double
                 ' Coulomb is used only when wall friction is nonzero; otherwise Rankine.
                 If DELTAd <> 0 Then
-                    Ka = Coulomb_Ka(S.Fr(MyN), PI / 2, 0, DELTAd, True, True)
+                    Ka = MODsoils.Coulomb_Ka(S.Fr(MyN), PI / 2, 0, DELTAd, True, True)
                 Else
-                    Ka = Rankine_Ka(S.Fr(MyN), True)
+                    Ka = MODsoils.Rankine_Ka(S.Fr(MyN), True)
                 End If
                 OutSv = Ka * SV1
             End If

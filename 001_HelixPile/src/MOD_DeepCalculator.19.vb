@@ -18,7 +18,7 @@ Partial Module MOD_DeepCalculator
             ' Surcharges that sit on the wall are not handled here.
             If S1.IsOnWall Then Exit Sub
 
-            Dim Ls As New Surcharge
+            Dim Ls As New MOD_Surcharges.Surcharge
             ' All changes to geometry and intensity below go to Ls, so S1 keeps its own values.
             S1.Copy(Ls)
 
@@ -100,7 +100,7 @@ Partial Module MOD_DeepCalculator
             N = Find_iAtEL(MyW, MyST.WallBottomActive)
 
             Ls.IsSurface = True
-            Dim ss As New Stage
+            Dim ss As New MOD_StageClass.Stage
             ReDim ss.SurfaceL(1)
             ss.SurfaceL(0).X = MyST.SurfaceL(0).X
             ss.SurfaceL(1).X = MyST.SurfaceL(MyST.SurfaceL.GetUpperBound(0)).X
@@ -192,7 +192,7 @@ Partial Module MOD_DeepCalculator
                 Dim [iS] As Integer = -1 '''considering que a sobrecarga esta totalmente para a direita
 
 
-                Dim B As Boring = DS.BoringAtX(MyW.x, MyN, MySoils)
+                Dim B As BoringHelpers.Boring = DS.BoringAtX(MyW.x, MyN, MySoils)
 
                 ' A strip whose x(0) is right of the wall has its ends swapped so that the edge
                 ' nearest the wall is used as xSL. This sets [iS] to 1, which sends the results to
@@ -217,7 +217,7 @@ Partial Module MOD_DeepCalculator
                 ' load.
                 Dim S1 As Soil = ModMain.SoilAt_XYZ(MyN, xSL, ySL - 0.01, ST, B, MySoils, tempUserCode, True, DS, DS.UseCustomLineMode, False, False, P3) '''the Soil on the Wall End
 
-                Dim F1 As New Footing(False)
+                Dim F1 As New MOD_Footings.Footing(False)
 
                 Dim D1 As Double = F1.CIRIA_METHOD_depthA(DxSR, S1.FR)
 

@@ -146,7 +146,7 @@ SKKIPPPM3:
                         End If
                     ElseIf Abs(Round(Cos(Mod_Math.RAD(F.THETA) - THETArad), 3)) = 0 Then
                         Dim ttT As Double = THETArad * 180 / PI
-                        Dim tempF As New Footing(False)
+                        Dim tempF As New MOD_Footings.Footing(False)
                         F.Copy(tempF, True, False)
                         Dim CoordinatesXPlural(0) As Double, CoordinatesYPlural(0) As Double
 

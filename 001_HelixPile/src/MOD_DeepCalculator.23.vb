@@ -105,7 +105,7 @@ Partial Module MOD_DeepCalculator
                             ' OrgY is read at F.X, not at the cell's X, so the tests below come
                             ' out the same for every cell. When F.z > OrgY the whole footing
                             ' therefore gives 0.
-                            OrgY = Y_Surface(MyN, F.X, ST)
+                            OrgY = ModMain.Y_Surface(MyN, F.X, ST)
                             If F.z > OrgY Then
                                 r = 0
                             Else

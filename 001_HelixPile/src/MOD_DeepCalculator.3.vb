@@ -24,10 +24,10 @@ Partial Module MOD_DeepCalculator
             xR = MyW.RES.x + MyW.RES.W
 
             'First find the surface left and right and the water level left and right
-            SurfaceElL = Y_Surface(xL, MyST)
-            SurfaceElR = Y_Surface(xR, MyST)
-            waterLEL = Y_water(MyN, MyST.Water, xL, xL)
-            waterREL = Y_water(MyN, MyST.Water, xR, xR)
+            SurfaceElL = ModMain.Y_Surface(xL, MyST)
+            SurfaceElR = ModMain.Y_Surface(xR, MyST)
+            waterLEL = MODwater.Y_water(MyN, MyST.Water, xL, xL)
+            waterREL = MODwater.Y_water(MyN, MyST.Water, xR, xR)
 
             ' Hydrostatic pressures are written first. The early exits below keep them as they
             ' are, and the rest of this sub only rescales or re-interpolates WpresL and WpresR.
@@ -113,7 +113,7 @@ Partial Module MOD_DeepCalculator
                     Else
                         ' Each face gets its own Boring, so zone changes made at one face's x
                         ' never reach the other side.
-                        Dim BoringL, BoringR As New Boring(False)
+                        Dim BoringL, BoringR As New BoringHelpers.Boring(False)
                         MyB.CopyTo(BoringL, False, False)
                         MyB.CopyTo(BoringR, False, False)
                         Call SoilZone.AdjustBoringForZones(BoringL, MyN, MyW.RES.x, MySoils, DS.SoilZones)
@@ -125,7 +125,7 @@ Partial Module MOD_DeepCalculator
                         Call Calculate_VerticalStresses_SoilRightSide(MyN, MyW, BoringR, MyST, MyGWT, MySoils, MyI, DS, UseCustomLineMode, tempUserCode, IncludeSlabsB, MyXML, P3)
                     End If
                 Else
-                    Dim boringL, boringR As New Boring(False)
+                    Dim boringL, boringR As New BoringHelpers.Boring(False)
                     Dim bl As New SurfaceLine
                     bl.GenerateEquivalentBoringAtX(MyN, MyW.RES.x, DS, boringL, MySoils, P3)
                     bl.GenerateEquivalentBoringAtX(MyN, MyW.RES.x + MyW.RES.W, DS, boringR, MySoils, P3)
@@ -178,17 +178,17 @@ Partial Module MOD_DeepCalculator
             iSoilR = 0
             Dim xL As Double = MyW.RES.x
             Dim xR As Double = MyW.RES.x + MyW.RES.W
-            Dim ySurfaceL As Double = Y_Surface(xL, MyST)
-            Dim ySurfaceR As Double = Y_Surface(xR, MyST)
-            Dim yWaterL As Double = Y_water(MyN, MyST.Water, xL, xL)
-            Dim yWaterR As Double = Y_water(MyN, MyST.Water, xR, xR)
+            Dim ySurfaceL As Double = ModMain.Y_Surface(xL, MyST)
+            Dim ySurfaceR As Double = ModMain.Y_Surface(xR, MyST)
+            Dim yWaterL As Double = MODwater.Y_water(MyN, MyST.Water, xL, xL)
+            Dim yWaterR As Double = MODwater.Y_water(MyN, MyST.Water, xR, xR)
             'Calculate total horizontal force on the left side
             MyW.SvTL(0, MyN) = 0
             MyW.SvTL(0, MyN) = 0
             ' When the wall top is below the ground surface, row 0 starts from the overburden SVE
             ' returns at the wall top, and the rows below build on it.
             If ScratchW < ySurfaceL Then
-                gg = SVE(MyN, MyW.RES.x, ScratchW, yWaterL, 0, MyST, MyB, True, DS.ProjectInfo.UnitSystem, MySoils, DS, False, UseCustomLineMode, MOD_SoilCodes.SoilCodes(0), False)
+                gg = ModMain.SVE(MyN, MyW.RES.x, ScratchW, yWaterL, 0, MyST, MyB, True, DS.ProjectInfo.UnitSystem, MySoils, DS, False, UseCustomLineMode, MOD_SoilCodes.SoilCodes(0), False)
                 MyW.SvTL(0, MyN) += gg
             End If
             'The gg relates to the scratch surface (scratch = ysurf or ysurf - eps) and to yw.
@@ -248,7 +248,7 @@ Partial Module MOD_DeepCalculator
             End If
             MyW.SvTR(0, MyN) = 0
             If ScratchW < ySurfaceR Then
-                gg = SVE(MyN, MyW.RES.x + MyW.RES.W, ScratchW, yWaterR, 0, MyST, MyB, True, DS.ProjectInfo.UnitSystem, MySoils, DS, False, UseCustomLineMode, MOD_SoilCodes.SoilCodes(0), False)
+                gg = ModMain.SVE(MyN, MyW.RES.x + MyW.RES.W, ScratchW, yWaterR, 0, MyST, MyB, True, DS.ProjectInfo.UnitSystem, MySoils, DS, False, UseCustomLineMode, MOD_SoilCodes.SoilCodes(0), False)
                 MyW.SvTR(0, MyN) += gg
             End If
             If MyB.Nlayers = 1 Then
@@ -395,10 +395,10 @@ Partial Module MOD_DeepCalculator
             iSoilL = MyST.SurfaceL.GetUpperBound(0)
             Dim xL As Double = MyW.RES.x
             Dim xR As Double = MyW.RES.x + MyW.RES.W
-            Dim ySurfaceL As Double = Y_Surface(xL, MyST)
-            Dim ySurfaceR As Double = Y_Surface(xR, MyST)
-            Dim yWaterL As Double = Y_water(MyN, MyST.Water, xL, xL)
-            Dim yWaterR As Double = Y_water(MyN, MyST.Water, xR, xR)
+            Dim ySurfaceL As Double = ModMain.Y_Surface(xL, MyST)
+            Dim ySurfaceR As Double = ModMain.Y_Surface(xR, MyST)
+            Dim yWaterL As Double = MODwater.Y_water(MyN, MyST.Water, xL, xL)
+            Dim yWaterR As Double = MODwater.Y_water(MyN, MyST.Water, xR, xR)
             'Calculate total horizontal force on the left side
             MyW.SvTL(0, MyN) = 0
             MyW.SvTL(0, MyN) = 0

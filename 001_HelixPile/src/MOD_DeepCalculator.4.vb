@@ -51,7 +51,7 @@ Partial Module MOD_DeepCalculator
             XLeft = MyW.RES.x
             XRight = MyW.RES.x + MyW.RES.W
             YLeft = ModMain.Y_Surface(XLeft, MyST)
-            YRight = Y_Surface(XRight, MyST)
+            YRight = ModMain.Y_Surface(XRight, MyST)
 
             Dim WLeft As Double
             WLeft = MODwater.Y_water(MyN, MyST.Water, XLeft, XLeft)
@@ -64,7 +64,7 @@ Partial Module MOD_DeepCalculator
             ' it receive the overburden, from SVE, between the ground and the wall top.
             If EndCoordinate < YRight Then
                 'boring is deep than check coordinates
-                TotalStressC = SVE(MyN, XRight, EndCoordinate, WRight, 0, MyST, MyB, True, UnitSystem, MySoils, DS, False, UseCustomLineMode, MOD_SoilCodes.SoilCodes(0), False)
+                TotalStressC = ModMain.SVE(MyN, XRight, EndCoordinate, WRight, 0, MyST, MyB, True, UnitSystem, MySoils, DS, False, UseCustomLineMode, MOD_SoilCodes.SoilCodes(0), False)
                 MyW.SvTR(0, MyN) += TotalStressC
             End If
 

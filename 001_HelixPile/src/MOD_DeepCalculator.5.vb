@@ -19,10 +19,10 @@ Partial Module MOD_DeepCalculator
             'we have now the information about layerlines but not about soilzones
             'we need to break the boring into layers which have a single sequence of lines on the left and a single sequence on the right
 
-            Dim B As New Boring(False)
+            Dim B As New BoringHelpers.Boring(False)
             ' B_Equiv holds the equivalent boring at the wall x. B is the working copy that each
             ' stage's soil zone adjustment modifies.
-            Dim B_Equiv As New Boring(False)
+            Dim B_Equiv As New BoringHelpers.Boring(False)
 
 
             MyB1.CopyTo(B, False, False)
@@ -85,7 +85,7 @@ Partial Module MOD_DeepCalculator
                 End If
                 ' Yl is the ground surface elevation at the wall x for stage j. It drives the
                 ' activation of the springs.
-                Dim Yl As Double = Y_SurfaceGeneral(j, MyW.RES.x, DS)
+                Dim Yl As Double = ModMain.Y_SurfaceGeneral(j, MyW.RES.x, DS)
                 For i As Integer = 0 To MyW.Nd
                     ' Activation flags are changed only when CheckActivationsB is set. Otherwise
                     ' the existing IsActive values are kept.
@@ -278,7 +278,7 @@ Partial Module MOD_DeepCalculator
                             ' undrained strength was used.
                             If HasSuProfiles Then
                                 If UndrainedAnalysisOn = True Then
-                                    Call AdjustForSoilSpringSuProfiles(MyW.SpLI(II), MySoils(MyB.MyLayers(i).LayerIndx), MyB.MyLayers(i).LayerIndx, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
+                                    Call ModMain.AdjustForSoilSpringSuProfiles(MyW.SpLI(II), MySoils(MyB.MyLayers(i).LayerIndx), MyB.MyLayers(i).LayerIndx, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
                                 End If
                             End If
 
@@ -403,7 +403,7 @@ Partial Module MOD_DeepCalculator
 
                         If HasSuProfiles Then
                             If UsingSuProfile = True Then
-                                Call AdjustForSoilSpringSuProfiles(MyW.SpLJ(II), MySoils(MyB.MyLayers(i).LayerIndx), MyB.MyLayers(i).LayerIndx, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
+                                Call ModMain.AdjustForSoilSpringSuProfiles(MyW.SpLJ(II), MySoils(MyB.MyLayers(i).LayerIndx), MyB.MyLayers(i).LayerIndx, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
                             End If
                         End If
 
@@ -495,7 +495,7 @@ Partial Module MOD_DeepCalculator
 
                         If HasSuProfiles Then
                             If DeactivatedLayerLines = True Then
-                                Call AdjustForSoilSpringSuProfiles(MyW.SpLI(II), MySoils(MyB.MyLayers(i).LayerIndx), MyB.MyLayers(i).LayerIndx, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
+                                Call ModMain.AdjustForSoilSpringSuProfiles(MyW.SpLI(II), MySoils(MyB.MyLayers(i).LayerIndx), MyB.MyLayers(i).LayerIndx, MyN, MyB, DS, MyW.RES.EL(II), SUPROFS, FSu)
                             End If
                         End If
 

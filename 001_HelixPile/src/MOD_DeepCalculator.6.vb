@@ -139,7 +139,7 @@ Partial Module MOD_DeepCalculator
                             ' strength has been written.
                             If UseSuProfile = True Then
                                 If IsUndrained = True Then
-                                    AdjustForSoilSpringSuProfiles(MyW.SpRI(ii), MySoils(MyB.MyLayers(KayRI).LayerIndx), MyB.MyLayers(KayRI).LayerIndx, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                                    ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRI(ii), MySoils(MyB.MyLayers(KayRI).LayerIndx), MyB.MyLayers(KayRI).LayerIndx, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
                                 End If
                             End If
                             MyW.SpRJ(ii).SoilIndex(MyN) = MyB.MyLayers(KayRI).LayerIndx
@@ -251,7 +251,7 @@ Partial Module MOD_DeepCalculator
                         MyW.nPoissonJ(ii) = MySoils(MyB.MyLayers(KayRI).LayerIndx).v
                         If UseSuProfile = True Then
                             If IsUndrained = True Then
-                                AdjustForSoilSpringSuProfiles(MyW.SpRJ(ii), MySoils(MyB.MyLayers(KayRI).LayerIndx), MyB.MyLayers(KayRI).LayerIndx, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                                ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRJ(ii), MySoils(MyB.MyLayers(KayRI).LayerIndx), MyB.MyLayers(KayRI).LayerIndx, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
                             End If
                         End If
                     Next
@@ -336,7 +336,7 @@ Partial Module MOD_DeepCalculator
                         MyW.nPoissonI(ii) = MySoils(MyB.MyLayers(KayRI).LayerIndx).v
                         If UseSuProfile = True Then
                             If IsUndrained = True Then
-                                AdjustForSoilSpringSuProfiles(MyW.SpRI(ii), MySoils(MyB.MyLayers(KayRI).LayerIndx), MyB.MyLayers(KayRI).LayerIndx, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
+                                ModMain.AdjustForSoilSpringSuProfiles(MyW.SpRI(ii), MySoils(MyB.MyLayers(KayRI).LayerIndx), MyB.MyLayers(KayRI).LayerIndx, MyN, MyB, DS, MyW.RES.EL(ii), SUPROFS, n2)
                             End If
                         End If
                     Next

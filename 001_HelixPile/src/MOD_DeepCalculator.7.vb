@@ -66,7 +66,7 @@ Partial Module MOD_DeepCalculator
                     ' OCR is written first because the Ko line below reads it back from the
                     ' spring.
                     MySP.OCR(MyN) = MySPT.SetOCRatElevation(Elevation, TempSoil, MySVE, TempSigV0, MySVEcurrent)
-                    MySP.Ko(MyN) = Ko_MayneKullhawy_1982_Sands(MySP.OCR(0), TempSoil.FR, True)
+                    MySP.Ko(MyN) = MODsoils.Ko_MayneKullhawy_1982_Sands(MySP.OCR(0), TempSoil.FR, True)
                 End If
             End If
         End Sub
@@ -371,7 +371,7 @@ Partial Module MOD_DeepCalculator
 
             Dim i0 As Integer
 
-            Dim MyB As New Boring(False)
+            Dim MyB As New BoringHelpers.Boring(False)
 
 
             'pre run to set uo passive properties for stages without movements
@@ -464,7 +464,7 @@ Partial Module MOD_DeepCalculator
             Dim ii As Integer
             ' 31.1.2020
             'The following variables reflect the largest number at the index,so add 1 to get the number of items
-            Dim MyB As New Boring(False)
+            Dim MyB As New BoringHelpers.Boring(False)
             ' The boring is copied so the generated layers go into MyB and MyB1 is not changed.
             MyB1.CopyTo(MyB, False, False)
 

@@ -423,7 +423,7 @@ Partial Module MOD_DeepCalculator
                 WaterYexc = MyST.Water.CustomSurface.Y_Surface(MyW.RES.x)
             End If
             ' Both sides test against this same surface elevation, taken at the wall's x.
-            SurchargeY = Y_Surface(MyW.RES.x, MyST)
+            SurchargeY = ModMain.Y_Surface(MyW.RES.x, MyST)
             For iD = 0 To MyW.Nd
                 If MyW.RES.EL(iD) < SurchargeY Then
                     MyW.SpLI(iD).IsActive(n) = True

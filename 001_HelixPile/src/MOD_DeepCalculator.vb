@@ -164,8 +164,8 @@ Partial Module MOD_DeepCalculator
             iwall = MyST.SurfaceL.GetUpperBound(0)
             Dim ELsurface1, ELsur2ace2 As Double
             iExc = 0
-            ELsurface1 = Y_Surface(MyW.RES.x, MyST)
-            ELsur2ace2 = Y_Surface(MyW.RES.x + MyW.RES.W, MyST)
+            ELsurface1 = ModMain.Y_Surface(MyW.RES.x, MyST)
+            ELsur2ace2 = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, MyST)
             ' When the lower surface is at or above the toe, EL(nd) itself meets the test, so this
             ' loop always returns.
             If ELsurface1 >= ELsur2ace2 Then
@@ -206,8 +206,8 @@ Partial Module MOD_DeepCalculator
             iwall = MyST.SurfaceL.GetUpperBound(0)
             Dim ELsurface1, ELsur2ace2 As Double
             iSur = 0
-            ELsurface1 = Y_Surface(MyW.RES.x, MyST)
-            ELsur2ace2 = Y_Surface(MyW.RES.x + MyW.RES.W, MyST)
+            ELsurface1 = ModMain.Y_Surface(MyW.RES.x, MyST)
+            ELsur2ace2 = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, MyST)
 
             If ELsurface1 >= ELsur2ace2 Then
                 If ELsurface1 < MyW.RES.EL(MyW.nd) Then
@@ -383,9 +383,9 @@ Partial Module MOD_DeepCalculator
                         ' This reads DS.UseCustomLineMode, not the UseCustomLineMode argument.
                         If DS.UseCustomLineMode = True Then
                             MyR = Math.Round(MyW.RES.x, 3)
-                            dhw1 = Y_SurfaceGeneral(n, MyR, DS)
+                            dhw1 = ModMain.Y_SurfaceGeneral(n, MyR, DS)
                             MyR = MyW.RES.x + MyW.RES.W
-                            dhw2 = Y_SurfaceGeneral(n, MyR, DS)
+                            dhw2 = ModMain.Y_SurfaceGeneral(n, MyR, DS)
                             Dim x2 As Double
                             ' The second boring is built at the face with the higher ground. On a
                             ' tie, that is the left face, rounded to 3 decimals.

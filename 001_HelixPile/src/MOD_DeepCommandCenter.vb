@@ -211,7 +211,7 @@ Public DeepCommandCenter As New DeepCommandCenters
 
             Dim i As Integer
             'Create a new surcharge on list
-            MySUR.Add(New Surcharge)
+            MySUR.Add(New MOD_Surcharges.Surcharge)
             i = MySUR.Count - 1
             ' Name holds the list index at the moment of creation.
             MySUR(i).Name = i
@@ -247,11 +247,11 @@ Public DeepCommandCenter As New DeepCommandCenters
             Next
 
             'Adjust the surface surcharge points
-            Call AdjustSurfaceSurcharge(MySUR(i), DS.Stages, DS)
+            Call MOD_DesignSection.AdjustSurfaceSurcharge(MySUR(i), DS.Stages, DS)
 
             ' Runs after the points are adjusted and after all stages have been cleared to
             ' inactive.
-            Call ActivateSurcharge(MySUR(i), True, StageCur, nStages)
+            Call MOD_DesignSection.ActivateSurcharge(MySUR(i), True, StageCur, nStages)
 
 
         End Sub

@@ -195,14 +195,14 @@ Partial Module MOD_DesignSection
         ' set on MyG.
         SetDrawingScales(MyG, SectionGraphWidth + 60, SectionGraphHeight - Zo, 40, 50)
 
-        LoadScale_Base = DetermineLoadDrawingScale(MyN, DS, MyG, False, True)
-        PileOffsetLoadScale = DeterminePlateLoadDrawingScale(MyN, DS, MyG)
+        LoadScale_Base = ModMain.DetermineLoadDrawingScale(MyN, DS, MyG, False, True)
+        PileOffsetLoadScale = ModMain.DeterminePlateLoadDrawingScale(MyN, DS, MyG)
         ' Line loads are drawn 25% larger than their computed scale.
-        LoadScale = DetermineLoadDrawingScale(MyN, DS, MyG, True, False) * 1.25
+        LoadScale = ModMain.DetermineLoadDrawingScale(MyN, DS, MyG, True, False) * 1.25
 
         ' When result axes are shown, both load scales drop to a third so arrows leave room for
         ' the result graphs.
-        If ResultAxesDisplayed(DS, MyN, DrawMyResults) Then
+        If ModMain.ResultAxesDisplayed(DS, MyN, DrawMyResults) Then
             LoadScale_Base /= 3
             LoadScale /= 3
         End If
@@ -420,7 +420,7 @@ Partial Module MOD_DesignSection
             ' stage.
             If DS.Stages(MyN).FlowNetIsCalculated And MyDrawMyResults(14) Then  'Draw Seepage
                 Try
-                    DrawGroundWaterGrid(g, DS.Stages(MyN).Pwp, MyG, DS.MyInfo, Xo, Zo)
+                    MODwater.DrawGroundWaterGrid(g, DS.Stages(MyN).Pwp, MyG, DS.MyInfo, Xo, Zo)
                 Catch ex As Exception
 
                 End Try
@@ -428,7 +428,7 @@ Partial Module MOD_DesignSection
         End If
 
         Try
-            DrawGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, Xo, Zo, MyG, DS.MyInfo, True, DS.ProjectInfo.Left, DS.ProjectInfo.Right, ShowBoringTransparentB, ShowBoringIndex, SmallFont)
+            MODwater.DrawGroundWaterTable(g, DS.Stages(MyN).Water, DS.Stages(MyN), MyN, Xo, Zo, MyG, DS.MyInfo, True, DS.ProjectInfo.Left, DS.ProjectInfo.Right, ShowBoringTransparentB, ShowBoringIndex, SmallFont)
         Catch ex As Exception
 
         End Try
@@ -576,7 +576,7 @@ Partial Module MOD_DesignSection
                         If Show_Ratio_Moment Then LoadNote = "RAT(Mom.)"
                         If Show_Ratio_Shear Then LoadNote = "RAT(Shear)"
 
-                        DrawShadeMeasureWithInterColorUpperLimit1(g, Text_Location.X, Text_Location.Y, 15, 130, DS.STRmax, LoadNote, 8, SmallFont)
+                        MODwater.DrawShadeMeasureWithInterColorUpperLimit1(g, Text_Location.X, Text_Location.Y, 15, 130, DS.STRmax, LoadNote, 8, SmallFont)
 
                         ' ShowLineOnRightSide is never set True in this method, so legends always
                         ' step along X by LegendWidth.
@@ -748,7 +748,7 @@ Partial Module MOD_DesignSection
 
         End Try
 
-        If ShowAxes Then
+        If ModMain.ShowAxes Then
 
             Try
 
@@ -765,7 +765,7 @@ Partial Module MOD_DesignSection
             Else
                 ' A linked section shows its parent's name, taken from DesignSections at
                 ' LinkIndex.
-                LoadNote = DS.Name + "(PARENT: " + DesignSections(DS.LinkIndex).Name + ")"
+                LoadNote = DS.Name + "(PARENT: " + MOD_3D_Project.DesignSections(DS.LinkIndex).Name + ")"
                 DrawSectionName(g, MyWidth, MyHeight, Xo, Zo, LoadNote, LargeFont)
             End If
         Catch ex As Exception

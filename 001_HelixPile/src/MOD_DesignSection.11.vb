@@ -195,10 +195,10 @@ Partial Module MOD_DesignSection
             ' The cylinder results are drawn before the pile body, so the body paints over them.
             ' Plate results are drawn after it, so they stay on top.
             If MySP(i).IsHelical Then
-                MySP(i).ControlResultDrawingsCylinder(g, HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
+                MySP(i).ControlResultDrawingsCylinder(g, ModMain.HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
 
             Else
-                MySP(i).ControlResultDrawingsCylinderNH(g, HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
+                MySP(i).ControlResultDrawingsCylinderNH(g, ModMain.HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
             End If
 
             Select Case MySP(i).MyPile.GeneralType
@@ -220,16 +220,16 @@ Partial Module MOD_DesignSection
 
             'Draw corrosion model
             If DS.IsCalculated Then
-                MySP(i).DrawCorrosion(g, HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont)
+                MySP(i).DrawCorrosion(g, ModMain.HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont)
             End If
 
-            MySP(i).DrawCapacity(g, HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates, False, Show_ResultAllGEOvalues)
+            MySP(i).DrawCapacity(g, ModMain.HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates, False, Show_ResultAllGEOvalues)
 
             If Show_Dimensions Then
                 If MySP(i).IsHelical Then
-                    MySP(i).MyPile.DrawDimensions(g, HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont)
+                    MySP(i).MyPile.DrawDimensions(g, ModMain.HelicalAnchors(MySP(i).MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont)
                 Else
-                    MySP(i).MyPile.drawdimensionsNH(g, NonHelicalSections, StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont)
+                    MySP(i).MyPile.drawdimensionsNH(g, ModMain.NonHelicalSections, StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont)
                 End If
             End If
         Next i
@@ -276,24 +276,24 @@ skipfc:
         End If
         'Draw Pile support
         If MySP.IsHelical Then
-            MySP.ControlResultDrawingsCylinder(g, HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
-            MySP.Draw(g, HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont, False, 0, 0, 0)
-            MySP.ControlResultDrawingsPlates(g, HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
+            MySP.ControlResultDrawingsCylinder(g, ModMain.HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
+            MySP.Draw(g, ModMain.HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont, False, 0, 0, 0)
+            MySP.ControlResultDrawingsPlates(g, ModMain.HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
 
 
         Else
 
-            MySP.ControlResultDrawingsCylinderNH(g, HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
-            MySP.MyPile.drawNH(g, NonHelicalSections, StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont, False, False, 0, 0, 0)
-            MySP.ControlResultDrawingsPlatesNH(g, HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
+            MySP.ControlResultDrawingsCylinderNH(g, ModMain.HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
+            MySP.MyPile.drawNH(g, ModMain.NonHelicalSections, StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont, False, False, 0, 0, 0)
+            MySP.ControlResultDrawingsPlatesNH(g, ModMain.HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates)
         End If
 
-        MySP.DrawCapacity(g, HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates, OptShowOnlyCriticalFailureB, OptShow_AllGEOvalues)
+        MySP.DrawCapacity(g, ModMain.HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, MyFont, SCLLOAD, DS, Show_ResultTension, Show_ResultCylinder, Show_ResultPlates, OptShowOnlyCriticalFailureB, OptShow_AllGEOvalues)
         If Show_Dimensions Then
             If MySP.IsHelical Then
-                MySP.MyPile.DrawDimensions(g, HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont)
+                MySP.MyPile.DrawDimensions(g, ModMain.HelicalAnchors(MySP.MyPile.Index), StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont)
             Else
-                MySP.MyPile.drawdimensionsNH(g, NonHelicalSections, StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont)
+                MySP.MyPile.drawdimensionsNH(g, ModMain.NonHelicalSections, StageCur, MyXo, MyYo, MyG, MyI, ShowTransparentB, tempTransparent, ShowStressCheckB, ResultOptionB, MyFont)
             End If
         End If
 

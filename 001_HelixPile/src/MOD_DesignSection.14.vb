@@ -204,7 +204,7 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
                     If Show_Ratio_Combined Then StageText = "RAT(Comb)"
                     If Show_Ratio_Moment Then StageText = "RAT(Mom.)"
                     If Show_Ratio_Shear Then StageText = "RAT(Shear)"
-                    Call DrawShadeMeasureWithInterColorUpperLimit1(g, PointStartColumnCheck.X,
+                    Call MODwater.DrawShadeMeasureWithInterColorUpperLimit1(g, PointStartColumnCheck.X,
                                           PointStartColumnCheck.Y, 15, 130, DS.STRmax, StageText, 8, MyFontSmall)
                     ' Moves the next scale one column sideways, or DX2_Width pixels down when
                     ' ratios are stacked below the model.
@@ -310,7 +310,7 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
         End If
 
         'Draw X and Y axes
-        If ShowAxes = True Then
+        If ModMain.ShowAxes = True Then
             Try
                 Call DrawGraphAxes(g, Xo, Zo, MyG, MyFontMedium, MyFontMedium)
             Catch ex As Exception

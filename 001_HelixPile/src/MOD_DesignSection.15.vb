@@ -185,17 +185,17 @@ Partial Module MOD_DesignSection
         SetDrawingScales(MyG, MyWidthResult, MyHeightResult - Zo, 40, 50)
 
         ' These scales replace the unit-based defaults set above.
-        GraphScaleGeneral = DetermineLoadDrawingScale(MyN, DS, MyG, False, True)
-        GraphScaleGeneralV = DeterminePlateLoadDrawingScale(MyN, DS, MyG)
+        GraphScaleGeneral = ModMain.DetermineLoadDrawingScale(MyN, DS, MyG, False, True)
+        GraphScaleGeneralV = ModMain.DeterminePlateLoadDrawingScale(MyN, DS, MyG)
 
 
         ' The moment scale is enlarged by 25% over the load scale.
-        GraphScaleGeneralM = DetermineLoadDrawingScale(MyN, DS, MyG, True, False) * 1.25
+        GraphScaleGeneralM = ModMain.DetermineLoadDrawingScale(MyN, DS, MyG, True, False) * 1.25
 
 
         ' Load scales are cut to a third when result axes are shown, which leaves room for the
         ' result plots.
-        If (ResultAxesDisplayed(DS, MyN, DrawMyResults)) Then
+        If (ModMain.ResultAxesDisplayed(DS, MyN, DrawMyResults)) Then
             GraphScaleGeneral = GraphScaleGeneral / 3
             GraphScaleGeneralM = GraphScaleGeneralM / 3
         End If
@@ -266,7 +266,7 @@ Partial Module MOD_DesignSection
                     If Show_Ratio_Moment Then S = "RAT(Mom.)"
                     If Show_Ratio_Shear Then S = "RAT(Shear)"
 
-                    DrawShadeMeasureWithInterColorUpperLimit1(g, StageRightPosition.X, StageRightPosition.Y, 15, 130, DS.STRmax, S, 8, MyFontSmall)
+                    MODwater.DrawShadeMeasureWithInterColorUpperLimit1(g, StageRightPosition.X, StageRightPosition.Y, 15, 130, DS.STRmax, S, 8, MyFontSmall)
 
                     If Not Show_AssumptionsOnSideB Then
                         StageRightPosition.X = StageRightPosition.X + Yspace
@@ -720,7 +720,7 @@ Partial Module MOD_DesignSection
         Try
 
 
-            Update_GenTree(TR, Project3D.DesignSections, Project3D.Soils, Project3D.Borings, UpdateALL, updateItem1, ExpandItem1)
+            Update_GenTree(TR, MOD_3D_Project.Project3D.DesignSections, MOD_3D_Project.Project3D.Soils, MOD_3D_Project.Project3D.Borings, UpdateALL, updateItem1, ExpandItem1)
 
         Catch ex As Exception
 

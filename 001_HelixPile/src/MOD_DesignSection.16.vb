@@ -128,7 +128,7 @@ Partial Module MOD_DesignSection
                             ' and tension is shown as the magnitude of its negative part. A
                             ' TotalLoadZtension(0) of -12.5 shows 12.5, and a positive value shows
                             ' 0.
-                            a = CStr(s) + ": Fcomp= " + CStr(Math.Round(Math.Max(DS(i2).Supports(s).MyLoads.TotalLoadZcomp(0), 0), 2)) + GeneralInfo.UnitF + ", Ftension= " + CStr(Math.Round(Math.Abs(Math.Min(DS(i2).Supports(s).MyLoads.TotalLoadZtension(0), 0)), 2)) + GeneralInfo.UnitF
+                            a = CStr(s) + ": Fcomp= " + CStr(Math.Round(Math.Max(DS(i2).Supports(s).MyLoads.TotalLoadZcomp(0), 0), 2)) + MOD_3D_Project.GeneralInfo.UnitF + ", Ftension= " + CStr(Math.Round(Math.Abs(Math.Min(DS(i2).Supports(s).MyLoads.TotalLoadZtension(0), 0)), 2)) + MOD_3D_Project.GeneralInfo.UnitF
                             DesignSectionStageBlockICO = 22
                             TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(2).Nodes.Add(a)
                             TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(2).Nodes.Item(s).ImageIndex = DesignSectionStageBlockICO
@@ -144,7 +144,7 @@ Partial Module MOD_DesignSection
                     TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).SelectedImageIndex = 10
                     Try
                         Dim s3 As Integer = -1
-                        For Each MyF As Footing In DS(i2).Footings
+                        For Each MyF As MOD_Footings.Footing In DS(i2).Footings
                             s3 = s3 + 1
                             b = ""
                             ' Cap nodes copy the icon of the Piles group, node 1, not the Pile
@@ -158,7 +158,7 @@ Partial Module MOD_DesignSection
                             TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).Nodes.Item(s3).SelectedImageIndex = DesignSectionStageBlockICO
 
                             Dim sp As Integer = -1
-                            For Each MyP As FootingPile In MyF.Piles
+                            For Each MyP As MOD_Footings.FootingPile In MyF.Piles
                                 sp = sp + 1
                                 a = "Pile " + CStr(sp + 1) + ": " + MyP.GetPileName() + ", @ x= " + CStr(Math.Round(MyP.MyPile.X(), 3)) + ", y= " & Math.Round(MyP.MyPile.Y(), 3)
                                 TR.Nodes.Item(o).Nodes.Item(i2).Nodes.Item(3).Nodes.Item(s3).Nodes.Add(a)
@@ -263,7 +263,7 @@ Partial Module MOD_DesignSection
 
 
                 ' Anchors start at index 0, so tree child s matches HelicalAnchors(s).
-                Try : DesignSectionStageBlockICO = TR.Nodes.Item(o).ImageIndex : For s = 0 To HelicalAnchors.GetUpperBound(0) : a = CStr(s) + ": " + HelicalAnchors(s).Name : TR.Nodes.Item(o).Nodes.Add(a) : TR.Nodes.Item(o).Nodes.Item(s).ImageIndex = DesignSectionStageBlockICO : TR.Nodes.Item(o).Nodes.Item(s).SelectedImageIndex = DesignSectionStageBlockICO : Next
+                Try : DesignSectionStageBlockICO = TR.Nodes.Item(o).ImageIndex : For s = 0 To ModMain.HelicalAnchors.GetUpperBound(0) : a = CStr(s) + ": " + ModMain.HelicalAnchors(s).Name : TR.Nodes.Item(o).Nodes.Add(a) : TR.Nodes.Item(o).Nodes.Item(s).ImageIndex = DesignSectionStageBlockICO : TR.Nodes.Item(o).Nodes.Item(s).SelectedImageIndex = DesignSectionStageBlockICO : Next
                 Catch ex As Exception
 
                 End Try

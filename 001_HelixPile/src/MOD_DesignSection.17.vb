@@ -16,30 +16,30 @@ Partial Module MOD_DesignSection
         x.WriteAttributeString("Version", My.Application.Info.Version.ToString)
 
         'write the general info
-        ProjectInfoToXML(x, Project3D.GeneralInfo, "General", "GeneralInfo")
-        Boring.WriteBoringsToXML(x, Project3D.Borings, "ALL")
-        WriteHelicalsectionsToXML(x, HelicalAnchors, "HelicalSections")
-        WritenNonHelicalsectionsToXML(x, NonHelicalSections, "NonHelicalSections")
-        WriteSoilsToXML(x, Project3D.Soils, "SoilProperties")
-        WriteTimeHistoriesToXML(x, "TimeHistories")
+        ProjectInfoToXML(x, MOD_3D_Project.Project3D.GeneralInfo, "General", "GeneralInfo")
+        BoringHelpers.Boring.WriteBoringsToXML(x, MOD_3D_Project.Project3D.Borings, "ALL")
+        WriteHelicalsectionsToXML(x, ModMain.HelicalAnchors, "HelicalSections")
+        WritenNonHelicalsectionsToXML(x, ModMain.NonHelicalSections, "NonHelicalSections")
+        MODsoils.WriteSoilsToXML(x, MOD_3D_Project.Project3D.Soils, "SoilProperties")
+        MODsoils.WriteTimeHistoriesToXML(x, "TimeHistories")
         writeDeckSectionsToXml(x, DeckSections.sections, "DeckSections")
 
         'write concrete materials
-        MaterialsToXML(x, Concrete, "ConcreteMaterials")
-        MaterialsToXML(x, RebarSteel, "RebarMaterials")
-        MaterialsToXML(x, Steel, "SteelMaterials")
-        MaterialsToXML(x, Timber, "TimberMaterials")
+        MaterialsToXML(x, ModMain.Concrete, "ConcreteMaterials")
+        MaterialsToXML(x, ModMain.RebarSteel, "RebarMaterials")
+        MaterialsToXML(x, ModMain.Steel, "SteelMaterials")
+        MaterialsToXML(x, ModMain.Timber, "TimberMaterials")
 
         GFRP_Material.WriteMaterialsToXML(x, GFRP_Materials)
 
-        WriteAllDesignSectionsToXML(x, DesignSections, "DesignSections")
+        WriteAllDesignSectionsToXML(x, MOD_3D_Project.DesignSections, "DesignSections")
 
         ' Field test records are written through the first design section only, so DesignSections
         ' must hold at least one entry.
-        DesignSections(0).WriteAllSPTrecordsToXML(x)
-        DesignSections(0).WriteAllCPTrecordsToXML(x)
+        MOD_3D_Project.DesignSections(0).WriteAllSPTrecordsToXML(x)
+        MOD_3D_Project.DesignSections(0).WriteAllCPTrecordsToXML(x)
 
-        DesignSections(0).WriteAllDCPrecordsToXML(x)
+        MOD_3D_Project.DesignSections(0).WriteAllDCPrecordsToXML(x)
         SPT_Analysis_Settings.WriteToXML(x, "All")
         Dim ps As New PileSettlementAcceptance
         ps.WritePileSettlementAcceptanceToXML(x, PileSettlementCriteria, "PileSettlementCriteria")
@@ -53,15 +53,15 @@ Partial Module MOD_DesignSection
         End If
 
         'write design sections --> borings--> LOAD Test Records 
-        Call DesignSections(0).WriteAllLoadTestrecordsToXML(x)
-        Call DesignSections(0).WriteAllLateralLoadTestrecordsToXML(x)
-        Dim tfp As New TorqueFactorProfile
+        Call MOD_3D_Project.DesignSections(0).WriteAllLoadTestrecordsToXML(x)
+        Call MOD_3D_Project.DesignSections(0).WriteAllLateralLoadTestrecordsToXML(x)
+        Dim tfp As New MOD_Helical.TorqueFactorProfile
         Call tfp.WriteInstallationFactorsToXML(x, TorqueInstallationProfiles, "TorqueInstallationFactors")
         Call PlateInstallationDisturb.WriteToXML(x, "PlateInstallationDisturbance")
-        Call PileAnalysisProfile.WriteProfilesToXML(x, "All", PileAnalysisProfiles)
+        Call PileAnalysisProfile.WriteProfilesToXML(x, "All", MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
         'added to be consistant with the 1D pile program
-        Call Project3D.WriteToXML(x, "P3", "Project3D")
+        Call MOD_3D_Project.Project3D.WriteToXML(x, "P3", "Project3D")
         x.WriteEndElement()
 
     End Sub
@@ -72,7 +72,7 @@ Partial Module MOD_DesignSection
     ''' </summary>
     Sub GetFromXML(ByRef WorkingDir As String)
 
-        IsCalculated = False
+        ModMain.IsCalculated = False
 
         Dim V As Xml.XmlNodeList
         Dim xe As Xml.XmlNode
@@ -83,21 +83,21 @@ Partial Module MOD_DesignSection
         V = ReturnXmlNodeList(WorkingDir, "/HelixProject", "Version", VER)
         Dim versionNumber As Double
         If VER <> "" Then
-            versionNumber = GetApplicationVersionToDouble(VER)
+            versionNumber = ModMain.GetApplicationVersionToDouble(VER)
         End If
 
         ' These defaults are set before the loop, so any element missing from the file keeps its
         ' default and any element present overwrites it.
-        Project3D.SPT_Records.Clear()
-        LoadTestRecords = Nothing
+        MOD_3D_Project.Project3D.SPT_Records.Clear()
+        MOD_LoadTest.LoadTestRecords = Nothing
         GFRP_Materials.Clear()
-        Dim tfs As TorqueFactorProfile
-        SPT_Analysis_Settings = New SPT_Bearing_Analysis(GeneralInfo)
+        Dim tfs As MOD_Helical.TorqueFactorProfile
+        SPT_Analysis_Settings = New MOD_SPT.SPT_Bearing_Analysis(GeneralInfo)
         PlateInstallationDisturb = New PlateDisturbanceFactors
         Dim pilesettlementcrit As New PileSettlementAcceptance
-        Call pilesettlementcrit.SetDefaultCriteria(PileSettlementCriteria, Project3D.GeneralInfo.UnitSystem)
-        tfs = New TorqueFactorProfile
-        tfs.SetDefault(TorqueInstallationProfiles, Project3D.GeneralInfo)
+        Call pilesettlementcrit.SetDefaultCriteria(PileSettlementCriteria, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
+        tfs = New MOD_Helical.TorqueFactorProfile
+        tfs.SetDefault(TorqueInstallationProfiles, MOD_3D_Project.Project3D.GeneralInfo)
 
         For Each xe In V
 
@@ -108,33 +108,33 @@ Partial Module MOD_DesignSection
                     Case "GeneralInfo"
 
                         xL = xe.ChildNodes(i).ChildNodes(0)
-                        ProjectInfoFromXML(xL, Project3D.GeneralInfo)
+                        ProjectInfoFromXML(xL, MOD_3D_Project.Project3D.GeneralInfo)
 
                     ' Both element names are read as borings.
                     Case "BoringData", "Borings"
 
                         xL = xe.ChildNodes(i)
-                        Call Boring.ReadBoringsFromXML(xL, Project3D.Borings)
+                        Call BoringHelpers.Boring.ReadBoringsFromXML(xL, MOD_3D_Project.Project3D.Borings)
 
                     Case "HelicalSections"
 
                         xL = xe.ChildNodes(i)
-                        ReadHelicalSectionsFromXML(xL, HelicalAnchors)
+                        ReadHelicalSectionsFromXML(xL, ModMain.HelicalAnchors)
 
                     Case "NonHelicalSections"
 
                         xL = xe.ChildNodes(i)
-                        ReadNonHelicalSectionsFromXML(xL, NonHelicalSections)
+                        ReadNonHelicalSectionsFromXML(xL, ModMain.NonHelicalSections)
 
                     Case "SoilProperties"
 
                         xL = xe.ChildNodes(i)
-                        ReadSoilsFromXML(xL, Project3D.Soils)
+                        MODsoils.ReadSoilsFromXML(xL, MOD_3D_Project.Project3D.Soils)
 
                     Case "TimeHistories"
 
                         xL = xe.ChildNodes(i)
-                        ReadTimeHistoriesFromXML(xL)
+                        MODsoils.ReadTimeHistoriesFromXML(xL)
 
                     Case "DeckSections"
 
@@ -143,39 +143,39 @@ Partial Module MOD_DesignSection
                     Case "ConcreteMaterials"
 
                         xL = xe.ChildNodes(i)
-                        MaterialsFromXML(xL, Concrete)
+                        MaterialsFromXML(xL, ModMain.Concrete)
 
                     Case "RebarMaterials"
 
                         xL = xe.ChildNodes(i)
-                        MaterialsFromXML(xL, RebarSteel)
+                        MaterialsFromXML(xL, ModMain.RebarSteel)
                         'a bug created the SP= 0, SO now I can see that it checks
-                        If RebarSteel Is Nothing = False Then
-                            For cnt = 0 To RebarSteel.GetUpperBound(0)
+                        If ModMain.RebarSteel Is Nothing = False Then
+                            For cnt = 0 To ModMain.RebarSteel.GetUpperBound(0)
                                 ' Only an exact zero eru is replaced, and this happens on every
                                 ' load.
-                                If RebarSteel(cnt).eru = 0 Then RebarSteel(cnt).eru = 0.0675
+                                If ModMain.RebarSteel(cnt).eru = 0 Then ModMain.RebarSteel(cnt).eru = 0.0675
                             Next
                         End If
                     Case "SteelMaterials"
 
                         xL = xe.ChildNodes(i)
-                        MaterialsFromXML(xL, Steel)
+                        MaterialsFromXML(xL, ModMain.Steel)
 
                         ' The jump skips the loop when no steel is loaded, because GetUpperBound
                         ' cannot be called on Nothing.
-                        If Steel Is Nothing Then GoTo line22
-                        For cnt = 0 To Steel.GetUpperBound(0)
+                        If ModMain.Steel Is Nothing Then GoTo line22
+                        For cnt = 0 To ModMain.Steel.GetUpperBound(0)
 
                             'a bug created the SP= 0, SO now I can see that it checks
-                            If Steel(cnt).eru = 0 Then Steel(cnt).eru = 0.0675
+                            If ModMain.Steel(cnt).eru = 0 Then ModMain.Steel(cnt).eru = 0.0675
 
                         Next
 line22:
                     Case "TimberMaterials"
 
                         xL = xe.ChildNodes(i)
-                        MaterialsFromXML(xL, Timber)
+                        MaterialsFromXML(xL, ModMain.Timber)
 
 
                     Case "GFRP_Materials"
@@ -186,7 +186,7 @@ line22:
                     Case "DesignSections"
 
                         xL = xe.ChildNodes(i)
-                        ReadAllDesignSectionsFromXML(xL, Project3D.DesignSections)
+                        ReadAllDesignSectionsFromXML(xL, MOD_3D_Project.Project3D.DesignSections)
 
                     ' ReportOptions is recognised but nothing is read from it.
                     Case "ReportOptions"
@@ -194,17 +194,17 @@ line22:
                     Case "SPTrecords"
 
                         xL = xe.ChildNodes(i)
-                        DesignSections(0).ReadAllSPTrecords(xL)
+                        MOD_3D_Project.DesignSections(0).ReadAllSPTrecords(xL)
 
                     Case "CPTrecords"
 
                         xL = xe.ChildNodes(i)
-                        DesignSections(0).ReadAllCPTrecords(xL)
+                        MOD_3D_Project.DesignSections(0).ReadAllCPTrecords(xL)
 
                     Case "DCP_Records"
 
                         xL = xe.ChildNodes(i)
-                        DesignSections(0).ReadAllDCPrecords(xL)
+                        MOD_3D_Project.DesignSections(0).ReadAllDCPrecords(xL)
 
                     Case "SPT_Bearing_Analysis"
 
@@ -230,12 +230,12 @@ line22:
                     Case "LoadTestRecords"
 
                         xL = xe.ChildNodes(i)
-                        DesignSections(0).ReadAllLoadTestRecords(xL)
+                        MOD_3D_Project.DesignSections(0).ReadAllLoadTestRecords(xL)
 
                     Case "LateralLoadTestRecords"
 
                         xL = xe.ChildNodes(i)
-                        DesignSections(0).ReadAllLateralLoadTestRecords(xL)
+                        MOD_3D_Project.DesignSections(0).ReadAllLateralLoadTestRecords(xL)
 
                     Case "TorqueInstallationFactors"
 
@@ -251,11 +251,11 @@ line22:
                     Case "PileAnalysisProfiles"
 
                         xL = xe.ChildNodes(i)
-                        Call PileAnalysisProfile.ReadProfilesFromXML(xL, PileAnalysisProfiles)
+                        Call PileAnalysisProfile.ReadProfilesFromXML(xL, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                     Case "Project3D"
 
-                        Call Project3D.ReadToXML(xe.ChildNodes(i).ChildNodes)
+                        Call MOD_3D_Project.Project3D.ReadToXML(xe.ChildNodes(i).ChildNodes)
 
 
                 End Select
@@ -266,24 +266,24 @@ line22:
 
 
         ' From here on, defaults fill whatever the file left empty or Nothing.
-        Call SetUpAllDefaultRebars(Rebars, Project3D.GeneralInfo)
-        Call ResetDefaultMaterialsIfRequired(GeneralInfo.UnitSystem)
+        Call MOD_Concrete.SetUpAllDefaultRebars(MOD_Concrete.Rebars, MOD_3D_Project.Project3D.GeneralInfo)
+        Call ResetDefaultMaterialsIfRequired(MOD_3D_Project.GeneralInfo.UnitSystem)
 
         If GFRP_Materials Is Nothing Then
-            GFRP_Material.SetStandardMaterials(GFRP_Materials, Project3D.GeneralInfo.UnitSystem)
+            GFRP_Material.SetStandardMaterials(GFRP_Materials, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
         ElseIf GFRP_Materials.Count = 0 Then
-            GFRP_Material.SetStandardMaterials(GFRP_Materials, Project3D.GeneralInfo.UnitSystem)
+            GFRP_Material.SetStandardMaterials(GFRP_Materials, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
         End If
 
         ' This guarantees at least one non-helical section after loading.
-        If NonHelicalSections.Count = 0 Then NonHelicalSections.Add(New ConcreteCirSec("Concrete Circular 01"))
-        If PileAnalysisProfiles.Count = 0 Then
+        If ModMain.NonHelicalSections.Count = 0 Then ModMain.NonHelicalSections.Add(New ConcreteCirSec("Concrete Circular 01"))
+        If MOD_PIleAnalysisProfile.PileAnalysisProfiles.Count = 0 Then
             'load default values
-            Dim pr As New PileAnalysisProfile(GeneralInfo)
-            Call pr.SetDefaultProfiles(PileAnalysisProfiles, Project3D.GeneralInfo)
+            Dim pr As New PileAnalysisProfile(MOD_3D_Project.GeneralInfo)
+            Call pr.SetDefaultProfiles(MOD_PIleAnalysisProfile.PileAnalysisProfiles, MOD_3D_Project.Project3D.GeneralInfo)
         End If
 
-        For Each ps In DesignSections
+        For Each ps In MOD_3D_Project.DesignSections
             For Each PS_Support In ps.Supports
                 If PS_Support.IsHelical = True Then
                     ' This runs once for each helical support, so a section with two helical

@@ -24,7 +24,7 @@ Partial Module MOD_DesignSection
             'Redim Stages
             ReDim Preserve ST(MyN)
             'Initialize new stage, when needed
-            If ST(MyN) Is Nothing Then ST(MyN) = New Stage()
+            If ST(MyN) Is Nothing Then ST(MyN) = New MOD_StageClass.Stage()
 
             'Name
             If LangNumber <> 1 Then
@@ -537,7 +537,7 @@ Partial Module MOD_DesignSection
                 Try
                     'Stages
                     If DS.Stages(N2) Is Nothing Then
-                        DS.Stages(N2) = New Stage()
+                        DS.Stages(N2) = New MOD_StageClass.Stage()
                     End If
                     'Surfaces
                     CopyStage_Surface(DS.Stages, N1, N2)

@@ -9,15 +9,15 @@ Partial Module MOD_DesignSection
         ''' </summary>
         Public Sub CopyStage_Methods(ByRef ST1 As MOD_StageClass.Stage, ByRef ST2 As MOD_StageClass.Stage, ByRef CopySoilCodeOptionsB As Boolean, ByRef CopyCustomPressuresB As Boolean, ByRef CopyCustomSlopeSurfaces As Boolean)
             If ST2.HelicalSettings Is Nothing Then
-                ST2.HelicalSettings = New Helical_Analysis_Settings(GeneralInfo())
+                ST2.HelicalSettings = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo())
             End If
             ' CopyTo writes into the existing object on ST2, which is why ST2's settings must
             ' exist first.
             ST1.HelicalSettings.CopyTo(ST2.HelicalSettings)
 
-            If ST2.WaveSettings Is Nothing Then ST2.WaveSettings = New WaveAnalysisSettings
-            If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New WaveAnalysisSettings
-            If ST1.FloodSettings Is Nothing Then ST1.FloodSettings = New FloodAnalysisSettings
+            If ST2.WaveSettings Is Nothing Then ST2.WaveSettings = New MOD_WavePressures.WaveAnalysisSettings
+            If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New MOD_WavePressures.WaveAnalysisSettings
+            If ST1.FloodSettings Is Nothing Then ST1.FloodSettings = New MOD_FloodLoads.FloodAnalysisSettings
             ' Flood and wave settings are given the result of Clone instead of ST1's reference.
             ST2.FloodSettings = ST1.FloodSettings.Clone
             ST2.WaveSettings = ST1.WaveSettings.Clone

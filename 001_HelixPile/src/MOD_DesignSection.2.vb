@@ -11,7 +11,7 @@ Partial Module MOD_DesignSection
             If CopyNames Then DS2.Name = DS1.Name
             DS2.MyInfo = DS1.ProjectInfo
             DS2.ProjectInfo = DS1.ProjectInfo
-            SetDefaultGlobal(DS2.GlobalXY, DS2.MyInfo)
+            ModMain.SetDefaultGlobal(DS2.GlobalXY, DS2.MyInfo)
             DS2.GlobalXY = DS1.GlobalXY
             DS2.OptionNoTension = DS1.OptionNoTension
             DS2.AngleFromY = DS1.AngleFromY
@@ -117,7 +117,7 @@ Partial Module MOD_DesignSection
                 If n2b >= 0 Then
                     n1 = Math.Min(n2b, NStages)
                     For i = 0 To n1
-                        If DS2.Stages(i) Is Nothing Then DS2.Stages(i) = New Stage
+                        If DS2.Stages(i) Is Nothing Then DS2.Stages(i) = New MOD_StageClass.Stage
                         DS2.Stages(i).SoilCode_Index = SoilCodeIndex(i)
                         DS2.Stages(i).SoilCode_Case = SoilCodeCase(i)
                         DS2.Stages(i).SoilCode_Use = SoilCodeUse(i)
@@ -141,18 +141,18 @@ Partial Module MOD_DesignSection
             End If
 
             For i = 0 To NStages
-                If DS2.Stages(i) Is Nothing Then DS2.Stages(i) = New Stage
+                If DS2.Stages(i) Is Nothing Then DS2.Stages(i) = New MOD_StageClass.Stage
                 Try
                     DS2.Stages(i).Name = DS1.Stages(i).Name
                 Catch ex As Exception
                 End Try
-                CopyStage_Surfaces(DS1.Stages(i), DS2.Stages(i), False)
-                CopyStage_Methods(DS1.Stages(i), DS2.Stages(i), CopySoilCodeOptionsB, True, True)
+                ModMain.CopyStage_Surfaces(DS1.Stages(i), DS2.Stages(i), False)
+                ModMain.CopyStage_Methods(DS1.Stages(i), DS2.Stages(i), CopySoilCodeOptionsB, True, True)
                 DS1.Stages(i).Water.CopyTo(DS2.Stages(i).Water, True, True)
             Next
             ' Surfaces are not copied. The target gets one surface rebuilt from the borings.
             ReDim DS2.Surfaces(0)
-            DetermineSurface(DS2.Surfaces(0), True, DS2.GlobalXY, DS2.MyInfo, Project3D.Borings)
+            DetermineSurface(DS2.Surfaces(0), True, DS2.GlobalXY, DS2.MyInfo, MOD_3D_Project.Project3D.Borings)
             Try
                 NStages = DS1.SurfaceSettings.GetUpperBound(0)
                 ReDim DS2.SurfaceSettings(NStages)
@@ -249,7 +249,7 @@ Partial Module MOD_DesignSection
             Try
                 DS2.Footings.Clear()
                 For Each Fteam In DS1.Footings
-                    Dim F2 As New Footing(True)
+                    Dim F2 As New MOD_Footings.Footing(True)
                     Fteam.Copy(F2, False, False)
                     DS2.Footings.Add(F2)
                 Next

@@ -125,7 +125,7 @@ Module MOD_DesignSection
                     ' A section linked to itself is not copied. Errors during the copy are
                     ' ignored.
                     If Me.LinkIndex <> DSindex Then
-                        Copy_DesignSection(Project3D.DesignSections(Me.LinkIndex), Me, True, True, True, True, True, True, False, False, False, False)
+                        Copy_DesignSection(MOD_3D_Project.Project3D.DesignSections(Me.LinkIndex), Me, True, True, True, True, True, True, False, False, False, False)
                     End If
                 End If
             Catch

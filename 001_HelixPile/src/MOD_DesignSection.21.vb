@@ -16,13 +16,13 @@ Partial Module MOD_DesignSection
             If nDesignSection = -1 Then Exit Sub
             ' Only analysis type 2 can have per-step output. All other types read one result set
             ' per stage.
-            If DesignSections(nDesignSection).Stages(StageCur).HelicalSettings.LateralAssume.AnalysisType <> 2 Then
+            If MOD_3D_Project.DesignSections(nDesignSection).Stages(StageCur).HelicalSettings.LateralAssume.AnalysisType <> 2 Then
                 systematicFEMmodel.importOutputOPENSEES(OpenSeesDIR & "FEM\DS" & DSindex & "\", StageCur)
             Else
-                If DesignSections(DSindex).currentDynaStep > -1 Then
+                If MOD_3D_Project.DesignSections(DSindex).currentDynaStep > -1 Then
                     ' Dynamic output is addressed by a label built from the stage and step. For
                     ' example, stage 2 and step 5 give "stg2dyn5".
-                    systematicFEMmodel.importOutputOPENSEES(OpenSeesDIR & "FEM\DS" & DSindex & "\", "stg" & StageCur & "dyn" & DesignSections(DSindex).currentDynaStep)
+                    systematicFEMmodel.importOutputOPENSEES(OpenSeesDIR & "FEM\DS" & DSindex & "\", "stg" & StageCur & "dyn" & MOD_3D_Project.DesignSections(DSindex).currentDynaStep)
                 Else
                     systematicFEMmodel.importOutputOPENSEES(OpenSeesDIR & "FEM\DS" & DSindex & "\", StageCur)
 
@@ -61,12 +61,12 @@ Partial Module MOD_DesignSection
             For stk = 0 To Stages.Count - 1
                 ' Each stage's water level is taken at the middle of the box in x and stored as a
                 ' flat surface.
-                systematicFEMmodel.WaterTables.Add(systematicFEMmodel.createSurfacePlainStrainConstant(Water_EL(stk, (systematicFEMmodel.boxXf + systematicFEMmodel.boxXi) / 2, Me, 0)))
+                systematicFEMmodel.WaterTables.Add(systematicFEMmodel.createSurfacePlainStrainConstant(MODwater.Water_EL(stk, (systematicFEMmodel.boxXf + systematicFEMmodel.boxXi) / 2, Me, 0)))
             Next
 
             ' Soil layers come from the boring at the box's mid-x. Layer indices run from 1 to
             ' Nlayers, and each layer elevation becomes a flat surface.
-            Dim bor = BoringAtX((systematicFEMmodel.boxXi + systematicFEMmodel.boxXf) / 2, 0, Project3D.Soils)
+            Dim bor = BoringAtX((systematicFEMmodel.boxXi + systematicFEMmodel.boxXf) / 2, 0, MOD_3D_Project.Project3D.Soils)
             For k = 1 To bor.Nlayers
                 systematicFEMmodel.soilLayers.Add(systematicFEMmodel.createSurfacePlainStrainConstant(bor.EL(k)))
             Next
@@ -97,7 +97,7 @@ Partial Module MOD_DesignSection
                 systematicFEMmodel.StageSurfaces.Add(systematicFEMmodel.createSurfacePlainStrain(xC, yC))
             Next
 
-            Dim bor = BoringAtX((systematicFEMmodel.boxXi + systematicFEMmodel.boxXf) / 2, 0, Project3D.Soils)
+            Dim bor = BoringAtX((systematicFEMmodel.boxXi + systematicFEMmodel.boxXf) / 2, 0, MOD_3D_Project.Project3D.Soils)
             For k = 1 To bor.Nlayers
                 systematicFEMmodel.soilLayers.Add(systematicFEMmodel.createSurfacePlainStrainConstant(bor.EL(k)))
             Next

@@ -45,7 +45,7 @@ Partial Module MOD_DesignSection
                     Case "ProjectInfo"
                         MODprojectInfo.ProjectInfoFromXML(xn, ProjectInfo)
                         MyInfo = ProjectInfo
-                        SetDefaultGlobal(GlobalXY, MyInfo)
+                        ModMain.SetDefaultGlobal(GlobalXY, MyInfo)
 
                         If ProjectInfo.UnitSystem = myUnits.imperialUnits Then
                             Me.ViewWidth = 3 'Set the correct view width if imperial units
@@ -151,9 +151,9 @@ Partial Module MOD_DesignSection
             ' Zero is treated as unset and replaced with 6.
             If MySupportConcCodeULT = 0 Then MySupportConcCodeULT = 6 ''If zero toggle setting for 09xx code
             'GENERATE PILE CENTER XY VALUES FOR FOOTING PILES
-            For Each fng As Footing In Footings
+            For Each fng As MOD_Footings.Footing In Footings
                 fng.ResetPileXYZ()
-                For Each fp As FootingPile In fng.Piles
+                For Each fp As MOD_Footings.FootingPile In fng.Piles
                     If fp.MyPile.IsHelical() Then fp.MyPile.MyPile.GeneratePlatePositions(True)
                 Next
             Next

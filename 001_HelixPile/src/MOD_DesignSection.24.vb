@@ -403,7 +403,7 @@ Partial Module MOD_DesignSection
                 End If
 
                 If Stages(I).HelicalSettings.UseLimitingEffectiveStress = True Then
-                    S(5, KK) = Math.Round(Stages(I).HelicalSettings.LimitSVE, 2) & " " & GeneralInfo.UnitS
+                    S(5, KK) = Math.Round(Stages(I).HelicalSettings.LimitSVE, 2) & " " & MOD_3D_Project.GeneralInfo.UnitS
                 Else
                     S(5, KK) = "N/A"
                 End If
@@ -417,7 +417,7 @@ Partial Module MOD_DesignSection
                         If Stages(I).HelicalSettings.UseSoilBonds = False Then
                             S(7, KK) = "Effective stress"
                         Else
-                            If Supports(0).MyPile.ShaftGroutDiameter > HelicalAnchors(Supports(0).MyPile.Index).Dp Then
+                            If Supports(0).MyPile.ShaftGroutDiameter > ModMain.HelicalAnchors(Supports(0).MyPile.Index).Dp Then
                                 S(7, KK) = "Soil bonds"
                             Else
                                 S(7, KK) = "Effective stress"
@@ -480,11 +480,11 @@ Partial Module MOD_DesignSection
             S(3, 0) = "Adhesion factor"
             S(3, 1) = "alpha c' or Su"
             S(4, 0) = "c1_limit"
-            S(4, 1) = "(" & GeneralInfo.UnitS & ")"
+            S(4, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitS & ")"
             S(5, 0) = "adhesion"
             S(5, 1) = "factor at c1"
             S(6, 0) = "c2_limt"
-            S(6, 1) = "(" & GeneralInfo.UnitS & ")"
+            S(6, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitS & ")"
             S(7, 0) = "adhesion"
             S(7, 1) = "factor at c2"
             Dim KK As Integer

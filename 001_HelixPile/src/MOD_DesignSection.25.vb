@@ -266,12 +266,12 @@ Partial Module MOD_DesignSection
         Public Function BoringAtX(ByRef X As Double, ByRef MyN As Integer, ByRef MySoils As List(Of Soil)) As BoringHelpers.Boring
 
 
-            Dim Baux As Boring = New Boring(False)
+            Dim Baux As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             If UseCustomLineMode = False Then
 
-                Dim MyB As Boring = Project3D.Borings(BoringIndex)
+                Dim MyB As BoringHelpers.Boring = MOD_3D_Project.Project3D.Borings(BoringIndex)
                 MyB.CopyTo(Baux, False, False)
-                Dim Z As Double = Y_Surface(MyN, X, Stages(MyN))
+                Dim Z As Double = ModMain.Y_Surface(MyN, X, Stages(MyN))
                 ' Entry 0 always takes the surface elevation Z. With one layer, the top of layer 1
                 ' moves to Z as well.
                 If Baux.Nlayers = 1 Then
@@ -305,7 +305,7 @@ Partial Module MOD_DesignSection
                 End If
             Else 'Custom UseCustomLines = True
                 Dim MySurface As SurfaceLine = LayerLines(0)
-                MySurface.GenerateEquivalentBoringAtX(MyN, X, Me, Baux, MySoils, Project3D)
+                MySurface.GenerateEquivalentBoringAtX(MyN, X, Me, Baux, MySoils, MOD_3D_Project.Project3D)
             End If
 
             ' This is reached when the scan matches no layer, returning the copy with its copied
@@ -380,8 +380,8 @@ L1:
         Public Function ReturnSurfaceAngleAtX(ByRef MyN As Integer, ByRef MyX1 As Double, ByRef MyX2 As Double) As Double
             On Error GoTo L0
             If MyX1 <> MyX2 Then
-                Dim Z1 As Double = Y_SurfaceGeneral(MyN, MyX1, Me)
-                Dim Z2 As Double = Y_SurfaceGeneral(MyN, MyX2, Me)
+                Dim Z1 As Double = ModMain.Y_SurfaceGeneral(MyN, MyX1, Me)
+                Dim Z2 As Double = ModMain.Y_SurfaceGeneral(MyN, MyX2, Me)
                 Return Math.Atan((Z2 - Z1) / (MyX2 - MyX1))
             End If
 L0:
@@ -497,15 +497,15 @@ L0:
                 ' follows the initial stress state.
                 If DS.UpdateSuAtEveryStage = True Then updateAtStage = MyN
 
-                Dim YS As Double = Y_SurfaceGeneral(MyN, X, DS)
+                Dim YS As Double = ModMain.Y_SurfaceGeneral(MyN, X, DS)
 
                 ' Points above the ground surface keep Su equal to c.
                 If Z <= YS Then
-                    Dim YW As Double = Water_EL(MyN, X, DS, MyLayerIndex)
+                    Dim YW As Double = MODwater.Water_EL(MyN, X, DS, MyLayerIndex)
                     Dim Uat As Double
                     ' Pore pressure is added only below the water level; above it Uat stays 0.
-                    If Z < YW Then Uat = Water_UatXYZ(MyN, DS, X, Z, Z, DS.ProjectInfo)
-                    SU1 = ModMain.SVE(updateAtStage, X, Z, YW, Uat, MyB, True, DS.ProjectInfo.UnitSystem, MySoils, DS, False, DS.UseCustomLineMode, tempUserCode, False, Project3D)
+                    If Z < YW Then Uat = MODwater.Water_UatXYZ(MyN, DS, X, Z, Z, DS.ProjectInfo)
+                    SU1 = ModMain.SVE(updateAtStage, X, Z, YW, Uat, MyB, True, DS.ProjectInfo.UnitSystem, MySoils, DS, False, DS.UseCustomLineMode, tempUserCode, False, MOD_3D_Project.Project3D)
 
                     If MySoil.SoilType = SoilClass.Clay Then
                         Select Case MyST.UndrainedAnalysis
@@ -606,7 +606,7 @@ L4:
         Public Function PileCapWizard(ByRef MyShape As Integer, ByRef r1 As Double, ByRef Bx As Double, ByRef By As Double, ByRef z As Double, ByRef nx As Integer, ByRef ny As Integer,
                                       ByRef Champher As Double, ByRef SpaceFactor As Double, ByRef Xcap As Double, ByRef Ycap As Double, ByRef UseDSpile As Boolean, ByRef PileL As Double, ByRef GenPileType As Integer, ByRef HelIndx As Integer,
                                       ByRef NonHelxInteger As Integer, UsePileSpacingB As Boolean) As MOD_Footings.Footing
-            Dim MyFooting As Footing
+            Dim MyFooting As MOD_Footings.Footing
             Dim m As Double = 1.5
             ' Unit systems above 1 use 0.5 instead of 1.5.
             If ProjectInfo.UnitSystem > 1 Then m = 1.5 / 3
@@ -670,7 +670,7 @@ L4:
                     MyFooting.Shape = 2
 
             End Select
-            For Each MyPilecap As FootingPile In MyFooting.Piles
+            For Each MyPilecap As MOD_Footings.FootingPile In MyFooting.Piles
                 ' Plate positions are regenerated for the helical piles in the new cap.
                 If MyPilecap.MyPile.IsHelical Then MyPilecap.MyPile.MyPile.GeneratePlatePositions(True)
             Next MyPilecap
@@ -684,7 +684,7 @@ L4:
         ''' Adds a 3 x 3 cap built from Supports(0), and only when the section has no footings yet.
         ''' </summary>
         Public Sub AddPileCapIfNotExists(ByRef nX As Integer, ByRef ny As Integer)
-            Dim MyFooting As Footing
+            Dim MyFooting As MOD_Footings.Footing
             If Footings.Count <= 0 Then
                 MyFooting = GenRectPileCapIfNotExists(3, 3, 3, Supports(0).MyPile)
                 Footings.Add(MyFooting)

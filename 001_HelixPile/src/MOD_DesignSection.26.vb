@@ -14,7 +14,7 @@ Partial Module MOD_DesignSection
     Partial Public Class DesignSection
 
         Public Function GenRectPileCapIfNotExists(ByRef nX As Integer, ByRef ny As Integer, ByVal SpaceFactor As Double, ByRef ProtoPile As Helical_Pile) As MOD_Footings.Footing
-            Dim FF As New Footing
+            Dim FF As New MOD_Footings.Footing
             Dim myDside As Double
             Dim x_MyPile As Double
             Dim y_MyPile As Double
@@ -22,21 +22,21 @@ Partial Module MOD_DesignSection
             Dim OverHang As Double
             Dim i As Integer
             FF.RedimStages(GetNumberOfStages)
-            FF.Shape = Footing.FootingGeometry.Circular
+            FF.Shape = MOD_Footings.Footing.FootingGeometry.Circular
 
             '  Evaluating Dside of shaft
             If ProtoPile.IsHelical Then
-                myDside = HelicalAnchors(ProtoPile.Index).Dp * ProjectInfo.ConvDX
+                myDside = ModMain.HelicalAnchors(ProtoPile.Index).Dp * ProjectInfo.ConvDX
             Else
-                myDside = NonHelicalSections(ProtoPile.Li(0).NonHelicalIndex).getDside(0, ProtoPile.Li(0).PreviousSection, True) * ProjectInfo.ConvDX
+                myDside = ModMain.NonHelicalSections(ProtoPile.Li(0).NonHelicalIndex).getDside(0, ProtoPile.Li(0).PreviousSection, True) * ProjectInfo.ConvDX
             End If
 
             '  Cheking the maximum ith of additional plates 
             x_MyPile = myDside
             If ProtoPile.IsHelical Then
                 ' The spacing base is the larger of the shaft side and every helix plate diameter.
-                For i = 0 To HelicalAnchors(ProtoPile.Index).MyPlates.GetUpperBound(0)
-                    x_MyPile = Math.Max(x_MyPile, HelicalAnchors(ProtoPile.Index).MyPlates(i).Dh * ProjectInfo.ConvDX)
+                For i = 0 To ModMain.HelicalAnchors(ProtoPile.Index).MyPlates.GetUpperBound(0)
+                    x_MyPile = Math.Max(x_MyPile, ModMain.HelicalAnchors(ProtoPile.Index).MyPlates(i).Dh * ProjectInfo.ConvDX)
                 Next
             End If
 
@@ -64,7 +64,7 @@ Partial Module MOD_DesignSection
             OverHang = Math.Min(OverHang, Math.Round(2 * myDside, 1))
 
             OverHang = OverHang + myDside
-            FF.Shape = Footing.FootingGeometry.Rectangular
+            FF.Shape = MOD_Footings.Footing.FootingGeometry.Rectangular
             ' The spacing is rounded to one decimal here, while the layout above used three. So Bx
             ' can differ slightly from the generated pile extent.
             FF.Bx = Math.Round((nX - 1) * Math.Round(x_MyPile, 1) + OverHang, 2)
@@ -90,7 +90,7 @@ Partial Module MOD_DesignSection
 
 
         Public Function GenRectPileCapFixedDimensions(ByRef nX As Integer, ByRef ny As Integer, ByRef Bx As Double, ByRef By As Double, ByRef ProtoPile As Helical_Pile) As MOD_Footings.Footing
-            Dim FF As New Footing
+            Dim FF As New MOD_Footings.Footing
             Dim myDside As Double
             Dim x_MyPile As Double
             Dim Padding As Double
@@ -100,25 +100,25 @@ Partial Module MOD_DesignSection
 
             Dim y_MyPile As Double
             FF.RedimStages(GetNumberOfStages)
-            FF.Shape = Footing.FootingGeometry.Circular
+            FF.Shape = MOD_Footings.Footing.FootingGeometry.Circular
 
             '  Evaluating Dside of shaft
             Select Case ProtoPile.GeneralType
                 Case Is = GeneralPileType.NonHelical
-                    myDside = NonHelicalSections(ProtoPile.Li(0).NonHelicalIndex).getDside(0, ProtoPile.Li(0).PreviousSection, False) * ProjectInfo.ConvDX
+                    myDside = ModMain.NonHelicalSections(ProtoPile.Li(0).NonHelicalIndex).getDside(0, ProtoPile.Li(0).PreviousSection, False) * ProjectInfo.ConvDX
                 Case Is = GeneralPileType.Helical
-                    myDside = HelicalAnchors(ProtoPile.Index).Dp * ProjectInfo.ConvDX
+                    myDside = ModMain.HelicalAnchors(ProtoPile.Index).Dp * ProjectInfo.ConvDX
                 Case Is = GeneralPileType.StoneColumn
                     ' The stone column diameter is used as stored, without ConvDX. If GeneralType
                     ' matches no case, myDside stays 0.
-                    myDside = Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).D
+                    myDside = MOD_3D_Project.Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).D
             End Select
 
             '  Cheking the maximum ith of additional plates 
             x_MyPile = myDside
             If ProtoPile.IsHelical Then
-                For i = 0 To HelicalAnchors(ProtoPile.Index).MyPlates.GetUpperBound(0)
-                    x_MyPile = Math.Max(x_MyPile, HelicalAnchors(ProtoPile.Index).MyPlates(i).Dh * ProjectInfo.ConvDX)
+                For i = 0 To ModMain.HelicalAnchors(ProtoPile.Index).MyPlates.GetUpperBound(0)
+                    x_MyPile = Math.Max(x_MyPile, ModMain.HelicalAnchors(ProtoPile.Index).MyPlates(i).Dh * ProjectInfo.ConvDX)
                 Next
             End If
 
@@ -154,14 +154,14 @@ Partial Module MOD_DesignSection
             FF.GenerateRectPileCap(nX, ny, x_MyPile, y_MyPile, Padding, ProtoPile)  'Modified April 2019, moved to have Bx=Lx
             'Modified August 2023
             If nX = 1 Or ny = 1 Then
-                For Each F As FootingPile In FF.Piles
+                For Each F As MOD_Footings.FootingPile In FF.Piles
                     F.PileIsFixed = True
                 Next
                 FF.PilesAreFixed = True
             End If
   
             'Assigning initialvalues for cap
-            FF.Shape = Footing.FootingGeometry.Rectangular
+            FF.Shape = MOD_Footings.Footing.FootingGeometry.Rectangular
             ' The given Bx and By are kept as they are, not recomputed from the spacing.
             FF.Bx = Bx
             FF.By = By
@@ -181,29 +181,29 @@ Partial Module MOD_DesignSection
             GenRectPileCapFixedDimensions = FF
         End Function
         Public Function GenPileCapTriangular(ByRef Bx As Double, ByRef By As Double, ByRef SideOffset As Double, ByRef ProtoPile As Helical_Pile, ByRef XpileCap As Double, ByRef YpileCap As Double) As MOD_Footings.Footing
-            Dim FF As New Footing
+            Dim FF As New MOD_Footings.Footing
             Dim myDside As Double
             Dim PileLength As Double
             Dim Xtri As Double
             Dim Ytri As Double
             Dim i As Integer
             FF.RedimStages(GetNumberOfStages)
-            FF.Shape = Footing.FootingGeometry.Triangle
+            FF.Shape = MOD_Footings.Footing.FootingGeometry.Triangle
 
             Select Case ProtoPile.GeneralType
                 Case GeneralPileType.NonHelical
-                    myDside = NonHelicalSections(ProtoPile.Li(0).NonHelicalIndex).getDside(0, ProtoPile.Li(0).PreviousSection, True) * ProjectInfo.ConvDX
+                    myDside = ModMain.NonHelicalSections(ProtoPile.Li(0).NonHelicalIndex).getDside(0, ProtoPile.Li(0).PreviousSection, True) * ProjectInfo.ConvDX
                 Case GeneralPileType.Helical
-                    myDside = HelicalAnchors(ProtoPile.Index).Dp * ProjectInfo.ConvDX
+                    myDside = ModMain.HelicalAnchors(ProtoPile.Index).Dp * ProjectInfo.ConvDX
                 Case GeneralPileType.StoneColumn
-                    myDside = Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).D
+                    myDside = MOD_3D_Project.Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).D
             End Select
             'Checking for additional plates
             Dim x_MyPile As Double
             x_MyPile = myDside
             If ProtoPile.IsHelical Then
-                For i = 0 To HelicalAnchors(ProtoPile.Index).MyPlates.GetUpperBound(0)
-                    x_MyPile = Math.Max(x_MyPile, HelicalAnchors(ProtoPile.Index).MyPlates(i).Dh * ProjectInfo.ConvDX)
+                For i = 0 To ModMain.HelicalAnchors(ProtoPile.Index).MyPlates.GetUpperBound(0)
+                    x_MyPile = Math.Max(x_MyPile, ModMain.HelicalAnchors(ProtoPile.Index).MyPlates(i).Dh * ProjectInfo.ConvDX)
                 Next
             End If
             PileLength = ProtoPile.GetLength
@@ -249,7 +249,7 @@ Partial Module MOD_DesignSection
         End Function
 
         Public Function GenPileCapCircular(ByRef D1 As Double, ByRef PileSpaceFactor As Double, ByRef SideClear As Double, ByRef ProtoPile As Helical_Pile, ByRef XpileCap As Double, ByRef YpileCap As Double) As MOD_Footings.Footing
-            Dim FF As New Footing
+            Dim FF As New MOD_Footings.Footing
             Dim PileSpacingCalculated As Double
             Dim myDside As Double
             Dim cSpace As Double, dSpace As Double
@@ -265,18 +265,18 @@ Partial Module MOD_DesignSection
 
             Select Case ProtoPile.GeneralType
                 Case GeneralPileType.NonHelical
-                    myDside = NonHelicalSections(ProtoPile.Li(0).NonHelicalIndex).getDside(0, ProtoPile.Li(0).PreviousSection, True) * ProjectInfo.ConvDX
+                    myDside = ModMain.NonHelicalSections(ProtoPile.Li(0).NonHelicalIndex).getDside(0, ProtoPile.Li(0).PreviousSection, True) * ProjectInfo.ConvDX
                 Case GeneralPileType.Helical
-                    myDside = HelicalAnchors(ProtoPile.Index).Dp * ProjectInfo.ConvDX
+                    myDside = ModMain.HelicalAnchors(ProtoPile.Index).Dp * ProjectInfo.ConvDX
                 Case GeneralPileType.StoneColumn
-                    myDside = Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).D
+                    myDside = MOD_3D_Project.Project3D.StoneColumnSections(ProtoPile.Li(0).NonHelicalIndex).D
             End Select
 
             'Checking for additional plates
             x_MyPile = myDside
             If ProtoPile.IsHelical Then
-                For i = 0 To HelicalAnchors(ProtoPile.Index).MyPlates.GetUpperBound(0)
-                    x_MyPile = Math.Max(x_MyPile, HelicalAnchors(ProtoPile.Index).MyPlates(i).Dh * ProjectInfo.ConvDX)
+                For i = 0 To ModMain.HelicalAnchors(ProtoPile.Index).MyPlates.GetUpperBound(0)
+                    x_MyPile = Math.Max(x_MyPile, ModMain.HelicalAnchors(ProtoPile.Index).MyPlates(i).Dh * ProjectInfo.ConvDX)
                 Next
             End If
             PileLength = ProtoPile.GetLength
@@ -395,7 +395,7 @@ Partial Module MOD_DesignSection
             Xo = MinX
             Xoo = MaxX
 
-            Dim ThisFooting As Footing
+            Dim ThisFooting As MOD_Footings.Footing
             For Each ThisFooting In Footings
                 Dim ThisOverhang As Double
                 ' The margin is three times the cap thickness, rounded. Piles reach six times that
@@ -616,7 +616,7 @@ Partial Module MOD_DesignSection
 
         Public Sub SetWaterElevationsForFloods()
             For i = 0 To GetNumberOfStages()
-                AdjustWaterElevationsForFlooding(Stages(i), Stages(i).Water)
+                MODwater.AdjustWaterElevationsForFlooding(Stages(i), Stages(i).Water)
             Next
         End Sub
 

@@ -64,7 +64,7 @@ Partial Module MOD_DesignSection
             Dim n As Integer = Me.GetNumberOfStages()
             Dim fsSideKerisel As Boolean, fsSideLCPC As Boolean, fsSideEC7 As Boolean
             For i = 0 To n
-                Dim st As Stage = Me.Stages(i)
+                Dim st As MOD_StageClass.Stage = Me.Stages(i)
                 ' Presence is judged by the side-friction method code alone. A stage using code 5,
                 ' 4 or 3 blocks the matching stage whatever its tip settings, so a second call
                 ' adds nothing.
@@ -244,14 +244,14 @@ Partial Module MOD_DesignSection
             ' external pipe and RC depth; otherwise the largest side dimension over all sections.
             If MySP.IsHelical Then
                 Dpile = 0
-                Dpile = Math.Max(Dpile, HelicalAnchors(MySP.Index).Dp)
+                Dpile = Math.Max(Dpile, ModMain.HelicalAnchors(MySP.Index).Dp)
                 If MySP.ShaftIsGrouted Then Dpile = Math.Max(Dpile, MySP.ShaftGroutDiameter)
-                If HelicalAnchors(MySP.Index).HasExternalPipe Then Dpile = Math.Max(Dpile, HelicalAnchors(MySP.Index).ExternalPipe.Dp)
-                If HelicalAnchors(MySP.Index).HasExternalRC Then Dpile = Math.Max(Dpile, HelicalAnchors(MySP.Index).RC.H)
+                If ModMain.HelicalAnchors(MySP.Index).HasExternalPipe Then Dpile = Math.Max(Dpile, ModMain.HelicalAnchors(MySP.Index).ExternalPipe.Dp)
+                If ModMain.HelicalAnchors(MySP.Index).HasExternalRC Then Dpile = Math.Max(Dpile, ModMain.HelicalAnchors(MySP.Index).RC.H)
             Else
                 Dpile = 0
                 For i = 1 To MySP.Li.Count
-                    If NonHelicalSections(MySP.Li(i - 1).NonHelicalIndex).getDside > Dpile Then Dpile = NonHelicalSections(MySP.Li(i - 1).NonHelicalIndex).getDside
+                    If ModMain.NonHelicalSections(MySP.Li(i - 1).NonHelicalIndex).getDside > Dpile Then Dpile = ModMain.NonHelicalSections(MySP.Li(i - 1).NonHelicalIndex).getDside
                 Next
             End If
             Dim n1 As Integer

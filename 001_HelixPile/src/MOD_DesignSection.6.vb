@@ -111,16 +111,16 @@ Partial Module MOD_DesignSection
         s(5, 0) = "Fmax tension (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
         s(6, 0) = "Cap. tension (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
         s(7, 0) = "Max. stress check"
-        s(8, 0) = "Pile length (" & GeneralInfo().UnitL & ")"
-        s(9, 0) = "Pile OD (" & GeneralInfo().UnitD & ")"
+        s(8, 0) = "Pile length (" & MOD_3D_Project.GeneralInfo().UnitL & ")"
+        s(9, 0) = "Pile OD (" & MOD_3D_Project.GeneralInfo().UnitD & ")"
         s(10, 0) = "Bearing"
-        s(11, 0) = "Pult cap. at y (" & GeneralInfo().UnitF & ")"
-        s(12, 0) = "y at Pult (" & GeneralInfo().UnitD & ")"
-        s(13, 0) = "All. cap at y (" & GeneralInfo().UnitF & ")"
-        s(14, 0) = "y at Pall (" & GeneralInfo().UnitD & ")"
-        s(15, 0) = "Lat. Dx (" & GeneralInfo().UnitD & ")"
-        s(16, 0) = "Lat. Fx (" & GeneralInfo().UnitF & ")"
-        s(17, 0) = "Lat. M (" & GeneralInfo().UnitM & ")"
+        s(11, 0) = "Pult cap. at y (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
+        s(12, 0) = "y at Pult (" & MOD_3D_Project.GeneralInfo().UnitD & ")"
+        s(13, 0) = "All. cap at y (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
+        s(14, 0) = "y at Pall (" & MOD_3D_Project.GeneralInfo().UnitD & ")"
+        s(15, 0) = "Lat. Dx (" & MOD_3D_Project.GeneralInfo().UnitD & ")"
+        s(16, 0) = "Lat. Fx (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
+        s(17, 0) = "Lat. M (" & MOD_3D_Project.GeneralInfo().UnitM & ")"
 
 
         Dim MystateS As String
@@ -194,8 +194,8 @@ Partial Module MOD_DesignSection
                 s(8, ii) = Math.Round(MyPile.Lfix + MyPile.Lfree, 3)
                 If MyPile Is Nothing = False Then
                     If DS(i).Supports(0).IsHelical Then
-                        s(9, ii) = Math.Round(HelicalAnchors(MyPile.MyPile.Index).Dp, DS(i).ProjectInfo.RoundDX)
-                        s(10, ii) = HelicalAnchors(MyPile.MyPile.Index).Return_HelixStringSummary()
+                        s(9, ii) = Math.Round(ModMain.HelicalAnchors(MyPile.MyPile.Index).Dp, DS(i).ProjectInfo.RoundDX)
+                        s(10, ii) = ModMain.HelicalAnchors(MyPile.MyPile.Index).Return_HelixStringSummary()
                     Else
                         s(9, ii) = Math.Round(MyPile.MyRes.GetNHpileDmax(), DS(i).ProjectInfo.RoundDX)
                         s(10, ii) = "Atip= " & Math.Round(MyPile.MyPile.MyTipPlate.Ah, DS(i).ProjectInfo.RoundA) & " " & DS(i).ProjectInfo.UnitL & "2"
@@ -212,21 +212,21 @@ Partial Module MOD_DesignSection
                     s(13, ii) = "N/A" 'not defined
                     s(14, ii) = "N/A" 'not defined
                 Else
-                    s(11, ii) = Math.Round(DS(i).RmaxComp_PY, Project3D.GeneralInfo.RoundF)
-                    s(12, ii) = Math.Round(DS(i).YmaxComp_PY, Project3D.GeneralInfo.RoundDX)
-                    s(13, ii) = Math.Round(DS(i).RallComp_PY, Project3D.GeneralInfo.RoundF)
-                    s(14, ii) = Math.Round(DS(i).YallComp_PY, Project3D.GeneralInfo.RoundDX)
+                    s(11, ii) = Math.Round(DS(i).RmaxComp_PY, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    s(12, ii) = Math.Round(DS(i).YmaxComp_PY, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                    s(13, ii) = Math.Round(DS(i).RallComp_PY, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    s(14, ii) = Math.Round(DS(i).YallComp_PY, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                 End If
                 ' Mode 0 reads the critical lateral result, while footing modes read the combined
                 ' one.
                 If DS(i).DeepFNDanalysisMode = 0 Then
-                    s(15, ii) = Math.Round(MyPile.MyRes.LateralCritical.DX, Project3D.GeneralInfo.RoundDX)
-                    s(16, ii) = Math.Round(MyPile.MyRes.LateralCritical.Fx, Project3D.GeneralInfo.RoundF)
-                    s(17, ii) = Math.Round(MyPile.MyRes.LateralCritical.M, Project3D.GeneralInfo.RoundM)
+                    s(15, ii) = Math.Round(MyPile.MyRes.LateralCritical.DX, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                    s(16, ii) = Math.Round(MyPile.MyRes.LateralCritical.Fx, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    s(17, ii) = Math.Round(MyPile.MyRes.LateralCritical.M, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                 Else
-                    s(15, ii) = Math.Round(MyPile.MyRes.LateralCritical_COMB.DX, Project3D.GeneralInfo.RoundDX)
-                    s(16, ii) = Math.Round(MyPile.MyRes.LateralCritical_COMB.Fx, Project3D.GeneralInfo.RoundF)
-                    s(17, ii) = Math.Round(MyPile.MyRes.LateralCritical_COMB.M, Project3D.GeneralInfo.RoundM)
+                    s(15, ii) = Math.Round(MyPile.MyRes.LateralCritical_COMB.DX, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                    s(16, ii) = Math.Round(MyPile.MyRes.LateralCritical_COMB.Fx, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    s(17, ii) = Math.Round(MyPile.MyRes.LateralCritical_COMB.M, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                 End If
             Else
                 ' A section that is not calculated shows N/A in every result row, with only name,
@@ -590,7 +590,7 @@ ContSTEPS:
     Public Sub GenerateSurfaceLines(ByRef DS As DesignSection, ByRef Angle As Double)
         On Error Resume Next
         Dim MySLU As New SurfaceLine
-        MySLU.GenerateFromDSAndBorings(Project3D.Borings(DS.BoringIndex), DS, 0, Angle, True, Project3D.Soils)
+        MySLU.GenerateFromDSAndBorings(MOD_3D_Project.Project3D.Borings(DS.BoringIndex), DS, 0, Angle, True, MOD_3D_Project.Project3D.Soils)
 
     End Sub
 
@@ -628,7 +628,7 @@ ContSTEPS:
         Try
 
             With MySLU
-                .DrawRegionsFromLayers(g, MyN, MyG, Xo, Zo, DS, Project3D.Soils, ShowTranLevelB, TranLevel)
+                .DrawRegionsFromLayers(g, MyN, MyG, Xo, Zo, DS, MOD_3D_Project.Project3D.Soils, ShowTranLevelB, TranLevel)
             End With
         Catch ex As Exception
 

@@ -116,18 +116,18 @@ Partial Module MOD_DesignSection
         Public Sub AddNewSurfaceLineLoad(ByRef MyL As List(Of LineLoads.LineLoad), ByVal FirstLoad As Boolean, ByVal MyX1 As Double, ByVal MyY1 As Double, ByVal MyQz As Double, ByVal MyQx As Double, ByVal nSectionCur As Integer)
             ' Nstages is refreshed from the Stages array so every per-stage array below matches
             ' the current stage count.
-            Project3D.DesignSections(nSectionCur).Nstages = Project3D.DesignSections(nSectionCur).Stages.GetUpperBound(0)
+            MOD_3D_Project.Project3D.DesignSections(nSectionCur).Nstages = MOD_3D_Project.Project3D.DesignSections(nSectionCur).Stages.GetUpperBound(0)
             Dim idot, inew As Integer
             Dim nStages1, StageCur As Integer
-            nStages1 = Project3D.DesignSections(nSectionCur).Nstages
-            StageCur = Project3D.DesignSections(nSectionCur).StageCur
+            nStages1 = MOD_3D_Project.Project3D.DesignSections(nSectionCur).Nstages
+            StageCur = MOD_3D_Project.Project3D.DesignSections(nSectionCur).StageCur
 
             If FirstLoad = False Then
                 inew = MyL.Count - 1
                 inew += 1
             End If
             If FirstLoad Then inew = 0
-            MyL.Add(New LineLoad)
+            MyL.Add(New LineLoads.LineLoad)
             inew = MyL.Count - 1
             ' The name is the load's index in the list at the time it is added.
             MyL(inew).name = CStr(inew)
@@ -148,9 +148,9 @@ Partial Module MOD_DesignSection
                 MyL(inew).Px(idot) = MyQx
                 MyL(inew).Pz(idot) = MyQz
                 MyL(inew).IsActive(idot) = False
-                AdjustSurfaceLineLoad(MyL(inew), Project3D.DesignSections(nSectionCur).Stages, Project3D.DesignSections(nSectionCur))
+                AdjustSurfaceLineLoad(MyL(inew), MOD_3D_Project.Project3D.DesignSections(nSectionCur).Stages, MOD_3D_Project.Project3D.DesignSections(nSectionCur))
             Next idot
-            If MyL(inew).IsSurface = True Then AdjustSurfaceLineLoad(MyL(inew), Project3D.DesignSections(nSectionCur).Stages, Project3D.DesignSections(nSectionCur))
+            If MyL(inew).IsSurface = True Then AdjustSurfaceLineLoad(MyL(inew), MOD_3D_Project.Project3D.DesignSections(nSectionCur).Stages, MOD_3D_Project.Project3D.DesignSections(nSectionCur))
             ' The new load is active from the current stage through the last one. Earlier stages
             ' stay inactive.
             ActivateLineLoad(MyL(inew), True, StageCur, nStages1)
@@ -159,14 +159,14 @@ Partial Module MOD_DesignSection
 #Region "surcharge"
 
     Public Sub AddNewSurfaceSurcharge(ByRef MySUR As List(Of MOD_Surcharges.Surcharge), ByVal MyX1 As Double, ByVal MyY1 As Double, ByVal MyX2 As Double, ByVal MyY2 As Double, ByVal MyQz As Double, ByVal MyQx As Double, ByVal nSectionCur As Integer)
-            DesignSections(nSectionCur).Nstages = DesignSections(nSectionCur).Stages.GetUpperBound(0)
+            MOD_3D_Project.DesignSections(nSectionCur).Nstages = MOD_3D_Project.DesignSections(nSectionCur).Stages.GetUpperBound(0)
             Dim idot As Integer
             Dim nStages1, StageCur As Integer
 
-            nStages1 = DesignSections(nSectionCur).Nstages
-            StageCur = DesignSections(nSectionCur).StageCur
+            nStages1 = MOD_3D_Project.DesignSections(nSectionCur).Nstages
+            StageCur = MOD_3D_Project.DesignSections(nSectionCur).StageCur
 
-            Dim NS As New Surcharge
+            Dim NS As New MOD_Surcharges.Surcharge
             Dim inew As Integer
             inew = MySUR.Count
             ' The name is the index the surcharge will have once it is added at the end of the
@@ -188,18 +188,18 @@ Partial Module MOD_DesignSection
             NS.IsElastic = True
             NS.IsOnWall = False
             NS.KeepBehindWall = False
-            Dim QQ As SurchargeStageParameters
+            Dim QQ As MOD_Surcharges.SurchargeStageParameters
 
 
             For idot = 0 To nStages1
-                QQ = New SurchargeStageParameters
+                QQ = New MOD_Surcharges.SurchargeStageParameters
                 QQ.qX1 = MyQx
                 QQ.qX2 = MyQx
                 QQ.qZ1 = MyQz
                 QQ.qZ2 = MyQz
                 QQ.IsActive = False
 
-            AdjustSurfaceSurcharge(NS, DesignSections(nSectionCur).Stages, DesignSections(nSectionCur))
+            AdjustSurfaceSurcharge(NS, MOD_3D_Project.DesignSections(nSectionCur).Stages, MOD_3D_Project.DesignSections(nSectionCur))
         Next idot
             ' Active from the current stage through the last one. The surcharge is added to the
             ' list only after it is set up.
@@ -220,7 +220,7 @@ Partial Module MOD_DesignSection
         SUR.Clear()
         Dim nStages1 As Integer
         nStages1 = DS.Stages.GetUpperBound(0)
-        SUR.Add(New Surcharge)
+        SUR.Add(New MOD_Surcharges.Surcharge)
         SUR(0).CreateStages(nStages1)
     End Sub
     Public Sub Redim_SurchargeNstages(ByRef SUR As MOD_Surcharges.Surcharge, ByVal Nstages As Integer)
@@ -270,7 +270,7 @@ Partial Module MOD_DesignSection
 
     End Sub
     Public Sub RedimMyLineLoads(ByRef L As List(Of LineLoads.LineLoad), ByRef nSTages1 As Integer)
-        For Each MyLL As LineLoad In L
+        For Each MyLL As LineLoads.LineLoad In L
             MyLL.RedimStages(nSTages1)
         Next
     End Sub

@@ -21,12 +21,12 @@ Partial Module MOD_DesignSection
         Try
             ' If DesignSections is Nothing or empty, the exception is swallowed here. The series
             ' reset below still runs, because it sits in its own Try block.
-            Dim ZZ As Integer = DesignSections.GetUpperBound(0)
+            Dim ZZ As Integer = MOD_3D_Project.DesignSections.GetUpperBound(0)
             For SecNr = 0 To ZZ
                 ' The left and right stack types are given opposite signs, -1 and 1. Every section
                 ' gets the same pair.
-                DesignSections(SecNr).StackDiagramsTypeL = -1
-                DesignSections(SecNr).StackDiagramsTypeR = 1
+                MOD_3D_Project.DesignSections(SecNr).StackDiagramsTypeL = -1
+                MOD_3D_Project.DesignSections(SecNr).StackDiagramsTypeR = 1
             Next
         Catch ex As Exception
         End Try

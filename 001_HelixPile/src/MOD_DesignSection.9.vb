@@ -286,7 +286,7 @@ Partial Module MOD_DesignSection
             If DRB(36) = True Then
                 DRB2(36) = False
                 If DS.Stages(0).LoadTestIndex >= 0 Then
-                    If LoadTestRecords Is Nothing = False Then
+                    If MOD_LoadTest.LoadTestRecords Is Nothing = False Then
                         DRB2(36) = True
                     End If
                 End If
@@ -418,7 +418,7 @@ Partial Module MOD_DesignSection
         Dim i As Integer
         ' The global calculated flag is cleared before the delete, so it is cleared even if the
         ' delete fails.
-        IsCalculated = False
+        ModMain.IsCalculated = False
         Try
             DS.Nstages = DS.Stages.GetUpperBound(0)
             i = DS.Nstages
@@ -491,13 +491,13 @@ Partial Module MOD_DesignSection
         End If
         ReDim ST(0 To I1)
         For i = 0 To I1
-            ST(i) = New Stage
+            ST(i) = New MOD_StageClass.Stage
             ReDim ST(i).SurfaceL(0 To 3)
             ST(i).Name = "Stage " & i
             ST(i).SurfaceL(0).X = DS.ProjectInfo.Left
             ' All four surface points start level at the elevation of MyLayers(1) in the section's
             ' boring, so BoringIndex and that layer must exist.
-            ST(i).SurfaceL(0).Y = Project3D.Borings(DS.BoringIndex).MyLayers(1).EL
+            ST(i).SurfaceL(0).Y = MOD_3D_Project.Project3D.Borings(DS.BoringIndex).MyLayers(1).EL
             ' The intermediate points split the section into thirds, rounded to 2 decimals. With
             ' Left -30 and Right 30, the X values are -30, -10, 10 and 30.
             ST(i).SurfaceL(1).X = Math.Round((DS.ProjectInfo.Right - ST(i).SurfaceL(0).X) / 3 + ST(i).SurfaceL(0).X, 2)
@@ -507,7 +507,7 @@ Partial Module MOD_DesignSection
             ST(i).SurfaceL(2).Y = ST(i).SurfaceL(0).Y
             ST(i).SurfaceL(3).Y = ST(i).SurfaceL(0).Y
             ST(i).FlowNetIsCalculated = False
-            ST(i).HelicalSettings = New Helical_Analysis_Settings(GeneralInfo)
+            ST(i).HelicalSettings = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo)
         Next
 
         If VersionDemo = True Then
@@ -537,7 +537,7 @@ Partial Module MOD_DesignSection
             ST(i).MultCode = New List(Of MultCodeUse)
             ST(i).MultCode.Add(New MultCodeUse With {.UserCodeIndex = 0, .UseCode = False})
             ST(i).CustomSlopeSurface.Clear()
-            If ST(i).HelicalSettings Is Nothing = True Then ST(i).HelicalSettings = New Helical_Analysis_Settings(GeneralInfo)
+            If ST(i).HelicalSettings Is Nothing = True Then ST(i).HelicalSettings = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo)
             ST(i).HelicalSettings.FS_HelicalBearing = 2
             ST(i).HelicalSettings.FS_HelicalShaft = 2
 
@@ -558,13 +558,13 @@ Partial Module MOD_DesignSection
             ST(i).Drive_TwoStep_Rect = False
             ST(i).Drive_Custom = False
 
-            If GeneralInfo.UnitSystem = 1 Then
+            If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Then
                 ST(i).Drive_TwoStep_RM1 = 0.024
                 ST(i).Drive_TwoStep_RM2 = 0.012
             Else
                 ' UnitConvert must have valid entries at index 1 and at UnitSystem - 1. With UCF
                 ' 1, the two values round to 3.77 and 1.89.
-                UCF = (UnitConvert(1).S) / (UnitConvert(GeneralInfo.UnitSystem - 1).S)
+                UCF = (UnitConvert(1).S) / (UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).S)
                 ST(i).Drive_TwoStep_RM1 = Math.Round(9.58 / 2.54 * UCF, 2)
                 ST(i).Drive_TwoStep_RM2 = Math.Round(4.79 / 2.54 * UCF, 2)
             End If
@@ -696,9 +696,9 @@ Partial Module MOD_DesignSection
         If VersionDemo = True Then
             ' In demo mode, the project top is set 20 above the initial ground surface, and the
             ' section copies that value.
-            Project3D.GeneralInfo.Top = ST(0).SurfaceL(0).Y + 20
-            DS.MyInfo.Top = GeneralInfo.Top
-            DS.ProjectInfo.Top = GeneralInfo.Top
+            MOD_3D_Project.Project3D.GeneralInfo.Top = ST(0).SurfaceL(0).Y + 20
+            DS.MyInfo.Top = MOD_3D_Project.GeneralInfo.Top
+            DS.ProjectInfo.Top = MOD_3D_Project.GeneralInfo.Top
         End If
 
     End Sub

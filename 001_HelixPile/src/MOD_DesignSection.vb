@@ -53,11 +53,11 @@ Partial Module MOD_DesignSection
     Sub AnalisysCodeSelection(code1 As Integer, codeCase1 As Integer, n1 As Integer, ByVal useCodeB As Boolean, ByVal useCodeMultB As Boolean, ByRef nDES As Integer)
 
         Dim ns, StageStart, StageEnd As Integer
-        StageStart = DesignSections(nDES).StageCur
+        StageStart = MOD_3D_Project.DesignSections(nDES).StageCur
         StageEnd = StageStart
         If n1 = 6 Then
             StageStart = 0
-            StageEnd = DesignSections(nDES).Stages.GetUpperBound(0)
+            StageEnd = MOD_3D_Project.DesignSections(nDES).Stages.GetUpperBound(0)
         End If
 
         ' Errors are swallowed, for example when StageCur is outside the stage array. Stages
@@ -66,17 +66,17 @@ Partial Module MOD_DesignSection
             ' UseMultipleCodes is set on every stage, not only on the target range. Turning
             ' multiple codes on clears SoilCode_Use everywhere first, so the next loop can switch
             ' it back on only for the chosen stages.
-            For ns = 0 To DesignSections(nDES).Stages.GetUpperBound(0)
-                DesignSections(nDES).Stages(ns).UseMultipleCodes = useCodeMultB
-                If useCodeMultB = True Then DesignSections(nDES).Stages(ns).SoilCode_Use = False
+            For ns = 0 To MOD_3D_Project.DesignSections(nDES).Stages.GetUpperBound(0)
+                MOD_3D_Project.DesignSections(nDES).Stages(ns).UseMultipleCodes = useCodeMultB
+                If useCodeMultB = True Then MOD_3D_Project.DesignSections(nDES).Stages(ns).SoilCode_Use = False
             Next
             For ns = StageStart To StageEnd
-                DesignSections(nDES).Stages(ns).SoilCode_Use = useCodeB
+                MOD_3D_Project.DesignSections(nDES).Stages(ns).SoilCode_Use = useCodeB
                 ' When the code is switched off, the previous index and case stay stored on the
                 ' stage.
                 If useCodeB Then
-                    DesignSections(nDES).Stages(ns).SoilCode_Index = code1
-                    DesignSections(nDES).Stages(ns).SoilCode_Case = codeCase1
+                    MOD_3D_Project.DesignSections(nDES).Stages(ns).SoilCode_Index = code1
+                    MOD_3D_Project.DesignSections(nDES).Stages(ns).SoilCode_Case = codeCase1
                 End If
             Next
         Catch ex As Exception
@@ -375,7 +375,7 @@ Partial Module MOD_DesignSection
     Sub ResetCalculated(ByRef MyST As MOD_StageClass.Stage(), MyN As Integer, ResetAll As Boolean)
         Dim ii As Integer
         If ResetAll = True Then
-            IsCalculated = False
+            ModMain.IsCalculated = False
             For ii = 0 To MyST.GetUpperBound(0)
                 MyST(ii).IsCalculated = False
                 MyST(ii).SpringIsCalculated = False
@@ -434,12 +434,12 @@ Partial Module MOD_DesignSection
         On Error GoTo L0
 
         ChildrenIndexTable = Nothing
-        Dim ubDES As Integer = DesignSections.GetUpperBound(0)
+        Dim ubDES As Integer = MOD_3D_Project.DesignSections.GetUpperBound(0)
         Dim i As Integer
         Dim iii As Integer = -1
-        Dim MainDS As Integer = GetMyDSparent(DesignSections(), nDES)
+        Dim MainDS As Integer = GetMyDSparent(MOD_3D_Project.DesignSections(), nDES)
         For i = 0 To ubDES
-            If DesignSections(i).LinkToDesignSection = True And DesignSections(i).LinkIndex = MainDS Then
+            If MOD_3D_Project.DesignSections(i).LinkToDesignSection = True And MOD_3D_Project.DesignSections(i).LinkIndex = MainDS Then
                 iii = iii + 1
                 ReDim Preserve ChildrenIndexTable(iii)
                 ChildrenIndexTable(iii) = i
@@ -514,7 +514,7 @@ L0:
                 ' nDES is the last index before the loop. For example, nDES = 2 with three cases
                 ' gives new sections 3, 4 and 5.
                 n = nDES + 1 + i
-                ADD_DesignSection(DesignSections(), nDES, True)
+                ADD_DesignSection(MOD_3D_Project.DesignSections(), nDES, True)
                 nDES = n0
                 MOD_DesignSection.AnalisysCodeSelection(CodeIndex, i, 6, True, False, n)
                 nDES = n0

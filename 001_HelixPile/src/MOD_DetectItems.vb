@@ -2,7 +2,7 @@ Module MOD_DetectItems
     Public Function DetectBorings(ByRef B() As BoringHelpers.Boring, ByRef GLXY As GraphSetting, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
         Dim i As Integer
         Dim retval As Integer = -1
-        For i = 1 To (Project3D.Borings.Count - 1)
+        For i = 1 To (MOD_3D_Project.Project3D.Borings.Count - 1)
             ' The box runs 10 pixels right of the boring X and from the top elevation EL(1) down
             ' to the graph bottom. Entry 0 is never tested.
             If Xcur >= B(i).X And Xcur <= B(i).X + 10 / GLXY.ScaleX AndAlso Zcur <= B(i).EL(1) And Zcur >= GLXY.Ymin Then
@@ -324,7 +324,7 @@ Module MOD_DetectItems
                     Case ItemTypeEnum.Surface
                     Case ItemTypeEnum.Surcharge
                     Case ItemTypeEnum.LineLoad
-                        Dim iDS As Integer = GetMyDSparent(DesignSections, nDesignSection)
+                        Dim iDS As Integer = GetMyDSparent(MOD_3D_Project.DesignSections, nDesignSection)
                         ' The tree is flagged for refresh only when the form returns True.
                         If (New FRM_EditLineLoad(ItemIndex, MyN, iDS)).GetValues Then
                             UpdateGenTreeNow = True

@@ -62,7 +62,7 @@ Module MOD_DownDrag
             w.WriteElementString("EL", EL)
             w.WriteElementString("Depth", Depth)
             ' The "DP" tag written here must match the "DP" case in ReadFromXML.
-            WriteDpointListToXML(w, DP,"DP","list")
+            MOD_HelicalPileAnalysisSettings.WriteDpointListToXML(w, DP,"DP","list")
             w.WriteElementString("InitialDepth", InitialDepth)
             w.WriteElementString("TOL", TOL)
             w.WriteEndElement()
@@ -85,7 +85,7 @@ Module MOD_DownDrag
                     Case "Depth"
                         Depth = xn1.InnerText
                     Case "DP"
-                        ReadDpointListFromXML(xn1, DP)
+                        MOD_HelicalPileAnalysisSettings.ReadDpointListFromXML(xn1, DP)
                     Case "InitialDepth"
                         InitialDepth = xn1.InnerText
                     Case "TOL"
@@ -294,7 +294,7 @@ Module MOD_DownDrag
             Dim dx_xn_tip(myN1) As Double
             Dim dx_PY_tip(myN1) As Double
             Dim Lt_pt(myN1) As Double
-            Dim StressPointOrig As New StressPoint
+            Dim StressPointOrig As New MOD_HelicalPileResults.StressPoint
             StressPointOrig.AxialSpring = New PYresponse(myN1) {}
             StressPointOrig.AxialSpringTension = New PYresponse(myN1) {}
 
@@ -303,8 +303,8 @@ Module MOD_DownDrag
             For i As Integer = 0 To myN1
                 dx_xn_tip(i) = HRES.StressPoints(MyN).dz_soil(i) - HRES.StressPoints(MyN).dz_soil(myN1)
                 dx_PY_tip(i) = HRES.StressPoints(MyN).PYpileRES(i).DZ - HRES.StressPoints(MyN).PYpileRES(myN1).DZ
-                CopyPYresponse(HRES.StressPoints(MyN).AxialSpring(i), StressPointOrig.AxialSpring(i))
-                CopyPYresponse(HRES.StressPoints(MyN).AxialSpringTension(i), StressPointOrig.AxialSpringTension(i))
+                MOD_HelicalPileResults.CopyPYresponse(HRES.StressPoints(MyN).AxialSpring(i), StressPointOrig.AxialSpring(i))
+                MOD_HelicalPileResults.CopyPYresponse(HRES.StressPoints(MyN).AxialSpringTension(i), StressPointOrig.AxialSpringTension(i))
                 Lt_pt(i) = sqrt((HRES.StressPoints(MyN).X(i) - HRES.StressPoints(MyN).X(0)) ^ 2 + (HRES.StressPoints(MyN).Y(i) - HRES.StressPoints(MyN).Y(0)) ^ 2 + (HRES.StressPoints(MyN).Z(i) - HRES.StressPoints(MyN).Z(0)) ^ 2)
             Next
 
@@ -317,7 +317,7 @@ Module MOD_DownDrag
             Dim dL_Iter As Double
             dL_Iter = 3 'in ft
             ' A unit system above 1 uses a 1 m step instead of 3 ft.
-            If GeneralInfo.UnitSystem > 1 Then
+            If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then
                 dL_Iter = 1 'in m
             End If
 
@@ -368,8 +368,8 @@ Module MOD_DownDrag
                     If (VAL_IsWithinTolerance(soil_Ult, Fs_Tip, dF)) Then
                         iStart = myN1
                         For iloop = 0 To iStart
-                            CopyPYresponse(StressPointOrig.AxialSpring(iloop), HRES.StressPoints(MyN).AxialSpring(iloop))
-                            CopyPYresponse(StressPointOrig.AxialSpringTension(iloop), HRES.StressPoints(MyN).AxialSpringTension(iloop))
+                            MOD_HelicalPileResults.CopyPYresponse(StressPointOrig.AxialSpring(iloop), HRES.StressPoints(MyN).AxialSpring(iloop))
+                            MOD_HelicalPileResults.CopyPYresponse(StressPointOrig.AxialSpringTension(iloop), HRES.StressPoints(MyN).AxialSpringTension(iloop))
                         Next
 
                         Return iGuess
@@ -377,8 +377,8 @@ Module MOD_DownDrag
 
                         iStart = myN1
                         For iloop = 0 To iStart
-                            CopyPYresponse(StressPointOrig.AxialSpring(iloop), HRES.StressPoints(MyN).AxialSpring(iloop))
-                            CopyPYresponse(StressPointOrig.AxialSpringTension(iloop), HRES.StressPoints(MyN).AxialSpringTension(iloop))
+                            MOD_HelicalPileResults.CopyPYresponse(StressPointOrig.AxialSpring(iloop), HRES.StressPoints(MyN).AxialSpring(iloop))
+                            MOD_HelicalPileResults.CopyPYresponse(StressPointOrig.AxialSpringTension(iloop), HRES.StressPoints(MyN).AxialSpringTension(iloop))
                         Next
                         ' When tip resistance exceeds the tip force, the search steps deeper.
                         ' Otherwise it halves the step and moves back up.

@@ -42,7 +42,7 @@ Module MOD_Draw2DPlan
                     ' Only project footings whose insertion point lies inside the window are
                     ' drawn. Design-section footings below are drawn unconditionally.
                     If myXP >= MyG.Xmin And myXP <= MyG.Xmax And myYP <= MyG.Ymax And myYP >= MyG.Ymin Then
-                        F(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, DrawHelicalPileResults.ShowSlabStrips, Footing.ShowBottomReinforcementBars, Footing.ShowTopReinforcementBars, DrawHelicalPileResults.SlabStripResultVisible, Footing.ShowReinforcementNames, DrawHelicalPileResults.ShowLocalReactions)
+                        F(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, DrawHelicalPileResults.ShowSlabStrips, MOD_Footings.Footing.ShowBottomReinforcementBars, MOD_Footings.Footing.ShowTopReinforcementBars, DrawHelicalPileResults.SlabStripResultVisible, MOD_Footings.Footing.ShowReinforcementNames, DrawHelicalPileResults.ShowLocalReactions)
                     End If
                 Next
             End If
@@ -54,7 +54,7 @@ Module MOD_Draw2DPlan
             If DS.Footings IsNot Nothing Then
                 For I = 0 To DS.Footings.Count - 1
                     myXP = DS.Footings(I).X : myYP = DS.Footings(I).Y
-                    DS.Footings(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, DrawHelicalPileResults.ShowSlabStrips, Footing.ShowBottomReinforcementBars, Footing.ShowTopReinforcementBars, DrawHelicalPileResults.SlabStripResultVisible, Footing.ShowReinforcementNames, DrawHelicalPileResults.ShowLocalReactions)
+                    DS.Footings(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, DrawHelicalPileResults.ShowSlabStrips, MOD_Footings.Footing.ShowBottomReinforcementBars, MOD_Footings.Footing.ShowTopReinforcementBars, DrawHelicalPileResults.SlabStripResultVisible, MOD_Footings.Footing.ShowReinforcementNames, DrawHelicalPileResults.ShowLocalReactions)
                 Next
             End If
         Catch ex As Exception
@@ -112,12 +112,12 @@ Module MOD_Draw2DPlan
         For I = 0 To S.RStop.GetUpperBound(0)
             N = S.RStop(I).N
             C = (S.H - 2 * S.RStop(I).C) / 2
-            Call CONC_COL_DetRebarXY(X, Y, N, C)
+            Call MOD_Concrete.CONC_COL_DetRebarXY(X, Y, N, C)
             For J = 0 To X.GetUpperBound(0)
                 CX = Xc - X(J) * CONVD * SCLP
                 CY = Yc + Y(J) * CONVD * SCLP
                 ' A bar that fails to draw is skipped so the remaining bars still appear.
-                Try : Draw_Rebar(g, S.RStop(I).R, CX, CY, SCLR, Color.Black) : Catch : End Try
+                Try : MOD_Concrete.Draw_Rebar(g, S.RStop(I).R, CX, CY, SCLR, Color.Black) : Catch : End Try
             Next
         Next
     End Sub
@@ -581,7 +581,7 @@ Module MOD_Draw2DPlan
             Dim I As Integer, myXP As Double, myYP As Double
             For I = 0 To F.Count - 1
                 myXP = F(I).X : myYP = F(I).Y
-                F(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, DrawHelicalPileResults.ShowSlabStrips, Footing.ShowBottomReinforcementBars, Footing.ShowTopReinforcementBars, DrawHelicalPileResults.SlabStripResultVisible, Footing.ShowReinforcementNames, DrawHelicalPileResults.ShowLocalReactions)
+                F(I).DrawPlan(g, Color.LightGray, MyN, MyG, MyXo, MyYo, SCLP, ShowLoads, ShowName, MyI, OptDrawMesh, MySlabFEMresults, DS, LAT_RES, DrawHelicalPileResults.ShowSlabStrips, MOD_Footings.Footing.ShowBottomReinforcementBars, MOD_Footings.Footing.ShowTopReinforcementBars, DrawHelicalPileResults.SlabStripResultVisible, MOD_Footings.Footing.ShowReinforcementNames, DrawHelicalPileResults.ShowLocalReactions)
             Next
         Catch ex As Exception
 
@@ -590,7 +590,7 @@ Module MOD_Draw2DPlan
         ' current.
         DrawNodes3D(NODES, g, MyG, MyXo, MyYo)
         Try
-            If ShowAxes = True Then DrawGraphAxesGR(g, MyWidth, MyHeight, MyXo, MyYo, MyG, MyFont, MyFont)
+            If ModMain.ShowAxes = True Then DrawGraphAxesGR(g, MyWidth, MyHeight, MyXo, MyYo, MyG, MyFont, MyFont)
         Catch ex As Exception
 
         End Try
@@ -1079,7 +1079,7 @@ L0:
         ' The margin is added on every side, so a set of coincident nodes still gives a box
         ' 2*DELTA wide and the scale division never hits zero.
         DELTA = 10
-        If GeneralInfo().UnitSystem > 1 Then DELTA = 3
+        If MOD_3D_Project.GeneralInfo().UnitSystem > 1 Then DELTA = 3
         MyYcent = (MyYmax + MyYmin) / 2 : MyXcent = (MyXmax + MyXmin) / 2
         MyXmin = MyXmin - DELTA : MyXmax = MyXmax + DELTA
         MyYmin = MyYmin - DELTA : MyYmax = MyYmax + DELTA
@@ -1110,8 +1110,8 @@ L0:
     Public Function GEN3D_MaxNoOfStages() As Integer
         Dim MaxStages As Integer, N As Integer
         Try
-            For N = 0 To DesignSections.GetUpperBound(0)
-                MaxStages = Math.Max(MaxStages, DesignSections(N).GetNumberOfStages())
+            For N = 0 To MOD_3D_Project.DesignSections.GetUpperBound(0)
+                MaxStages = Math.Max(MaxStages, MOD_3D_Project.DesignSections(N).GetNumberOfStages())
             Next
         Catch ex As Exception
 

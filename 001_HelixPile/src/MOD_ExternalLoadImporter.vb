@@ -464,7 +464,7 @@ Module MOD_ExternalLoadImporter
                     ' bound. It is written back to the item so later passes skip creation.
                     DSindex = P3.DesignSections.GetUpperBound(0)
                     e.DSindex = DSindex
-                    Dim DS As DesignSection = P3.DesignSections(DSindex)
+                    Dim DS As MOD_DesignSection.DesignSection = P3.DesignSections(DSindex)
                     For Each sg In DS.Stages
                         sg.HelicalSettings.LateralAssume.MomentDirectionXX = -1
                         sg.HelicalSettings.LateralAssume.MomentDirectionYY = -1
@@ -546,7 +546,7 @@ Module MOD_ExternalLoadImporter
                             End If
 
                             If DoCreatePileCap = True Then
-                                Dim PileCap As New Footing(True)
+                                Dim PileCap As New MOD_Footings.Footing(True)
                                 PileCap.Name = "Pile cap"
 
                                 ' VAL holds one entry per load case, and Count - 1 is compared
@@ -580,7 +580,7 @@ Module MOD_ExternalLoadImporter
                                 ' ImportExternalLoadConnectionToDesignSections sets the same mode
                                 ' before adding to them.
                                 PileCap.LoadingMode = 1
-                                DS.Footings = New List(Of Footing)
+                                DS.Footings = New List(Of MOD_Footings.Footing)
                                 DS.Footings.Add(PileCap)
                                 If o.ImportToSingleMat = True Then
                                     If MinXY IsNot Nothing Then
@@ -668,7 +668,7 @@ Module MOD_ExternalLoadImporter
                     DS.DeepFNDanalysisMode = Math.Max(DS.DeepFNDanalysisMode, 1)
                     ' ItemIndex must be a valid footing index here. In single-mat mode it is set
                     ' to 0, the pile cap created in ImportLoadsToDesignSections.
-                    Dim ft As Footing = DS.Footings(o.ItemIndex)
+                    Dim ft As MOD_Footings.Footing = DS.Footings(o.ItemIndex)
                     ft.LoadingMode = 1
                     Dim bEstablished As Boolean = False
                     ' The load is overwritten in every load group of the footing that holds a load
@@ -1021,7 +1021,7 @@ Module MOD_ExternalLoadImporter
                 Case "MM" : Lsap = 2 : mult = 0.001
                 Case "FT", "FEET" : Lsap = 1 : mult = 1
             End Select
-            Dim uconv As UnitConversion = ModMain.DetermineUnitConvertor(Lsap, MyI.UnitSystem)
+            Dim uconv As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(Lsap, MyI.UnitSystem)
             convL = uconv.L * mult
             convM = convL * convF
 

@@ -225,7 +225,7 @@ Partial Module MOD_FitSettlementAnalysis
                 MyST.CopyTo(MySettings(stageNum))
 
                 ' **MODERATE BOTTLENECK**: Clone boring data (expensive copy)
-                Dim myB As New Boring(False) : P3.Borings(DS.BoringIndex).CopyTo(myB, False, False)
+                Dim myB As New BoringHelpers.Boring(False) : P3.Borings(DS.BoringIndex).CopyTo(myB, False, False)
 
                 ' Initialize analysis results (moderate cost)
                 myCalc.InitializeResultsetc(SP, RES, DS)

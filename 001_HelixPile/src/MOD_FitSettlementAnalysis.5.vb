@@ -144,7 +144,7 @@ Partial Module MOD_FitSettlementAnalysis
 
                 'CONFIGURE SETTINGS FOR ALL STAGES
                 Dim myST_array As New List(Of Helical_Analysis_Settings)
-                Dim boringClass As Boring
+                Dim boringClass As BoringHelpers.Boring
                 ' Runs 0 To n inclusive, so n is taken as the last stage index, and every stage
                 ' gets this candidate's tip parameters.
                 For i = 0 To n
@@ -161,7 +161,7 @@ Partial Module MOD_FitSettlementAnalysis
 
                 MyST.CopyTo(myST_array(stageNum)) 'MyST PASSED COMES FROM: CALLING SUB
 
-                boringClass = New Boring(False)
+                boringClass = New BoringHelpers.Boring(False)
                 P3.Borings(DS.BoringIndex).CopyTo(boringClass, False, False)
                 ' Results are initialised, then capacities are computed, then settlement is
                 ' computed. The settlement step reads from the same RES.
@@ -220,11 +220,11 @@ Partial Module MOD_FitSettlementAnalysis
                                                ByRef g As GeneticParametersSettlementAnalysis) As List(Of Soil)
 
             'VALIDATE INPUTS
-            If Not LoadTestRecords Is Nothing Then Else Return Nothing
+            If Not MOD_LoadTest.LoadTestRecords Is Nothing Then Else Return Nothing
             ' Invalid load-test references return Nothing with no fallback. Only a bad SPT index
             ' or a failed search falls back.
             If DS.Stages(MyN).LoadTestIndex < 0 Then Return Nothing
-            If DS.Stages(MyN).LoadTestIndex > LoadTestRecords.GetUpperBound(0) Then Return Nothing
+            If DS.Stages(MyN).LoadTestIndex > MOD_LoadTest.LoadTestRecords.GetUpperBound(0) Then Return Nothing
             If DS.SPTindex < 0 OrElse DS.SPTindex >= P3.SPT_Records.Count Then
                 Console.WriteLine("No SPT data available for SPT-based fitting")
                 'FALL BACK TO REGULAR SOIL FITTING
@@ -245,9 +245,9 @@ Partial Module MOD_FitSettlementAnalysis
 
             Select Case g.SETTLEMENT_CURVE_TYPE
                 Case 0 '#0 SETTLEMENT RANGE/ENVELOPE
-                    PYsettlement = (LoadTestRecords(i).ExtractEnvelopeWithMaxSettlement(5.0))
+                    PYsettlement = (MOD_LoadTest.LoadTestRecords(i).ExtractEnvelopeWithMaxSettlement(5.0))
                 Case 1 '#1 VIRGIN CURVE ONLY
-                    PYsettlement = (LoadTestRecords(i).ExtractVirginCurve())
+                    PYsettlement = (MOD_LoadTest.LoadTestRecords(i).ExtractVirginCurve())
 
                 ' Returns Nothing and does not fall back, unlike a missing SPT record.
                 Case 2 ' REBOUNDS NOT SUPPORTED FOR SPT-BASED FITTING
@@ -273,7 +273,7 @@ Partial Module MOD_FitSettlementAnalysis
             ' The project's soils are copied and never edited directly here.
             Soil.CopyArray(P3.Soils, originalSoils)
 
-            Dim boringClass As New Boring(False)
+            Dim boringClass As New BoringHelpers.Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(boringClass, False, False)
 
             Try
@@ -301,10 +301,10 @@ Partial Module MOD_FitSettlementAnalysis
                                      ByRef P3 As Project3D_Deep,
                                      ByRef g As GeneticParametersSettlementAnalysis) As List(Of Soil)
 
-            If Not LoadTestRecords Is Nothing Then Else Return Nothing
+            If Not MOD_LoadTest.LoadTestRecords Is Nothing Then Else Return Nothing
 
             If DS.Stages(MyN).LoadTestIndex < 0 Then Return Nothing
-            If DS.Stages(MyN).LoadTestIndex > LoadTestRecords.GetUpperBound(0) Then Return Nothing
+            If DS.Stages(MyN).LoadTestIndex > MOD_LoadTest.LoadTestRecords.GetUpperBound(0) Then Return Nothing
 
             Dim D As Double = DS.Supports(0).Z - DS.Supports(0).Lfree - DS.Supports(0).Lfix
 
@@ -317,9 +317,9 @@ Partial Module MOD_FitSettlementAnalysis
 
 
                 Case 0 '#0 SETTLEMENT RANGE/ENVELOPE
-                    PYsettlement = (LoadTestRecords(i).ExtractEnvelopeWithMaxSettlement(5.0))
+                    PYsettlement = (MOD_LoadTest.LoadTestRecords(i).ExtractEnvelopeWithMaxSettlement(5.0))
                 Case 1 '#1 VIRGIN CURVE ONLY
-                    PYsettlement = (LoadTestRecords(i).ExtractVirginCurve())
+                    PYsettlement = (MOD_LoadTest.LoadTestRecords(i).ExtractVirginCurve())
                 Case 2 '#2 UNLOADING REBOUND CURVE
                     ' The rebound curve is not fitted, so the caller receives Nothing.
                     Return Nothing
@@ -342,7 +342,7 @@ Partial Module MOD_FitSettlementAnalysis
             Soil.CopyArray(P3.Soils, originalSoils)
 
             Dim j As Integer = 0
-            Dim boringClass As New Boring(False)
+            Dim boringClass As New BoringHelpers.Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(boringClass, False, False)
 
             Dim useLineMode As Boolean = DS.UseCustomLineMode

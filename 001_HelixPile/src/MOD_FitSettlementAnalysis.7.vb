@@ -25,7 +25,7 @@ Partial Module MOD_FitSettlementAnalysis
 
             Dim threadSafeSettings As New List(Of Helical_Analysis_Settings)
             threadSafeSettings.Add(MyST)
-            Dim threadSafeBor As New Boring(False)
+            Dim threadSafeBor As New BoringHelpers.Boring(False)
             Dim NumStages As Integer = DS.GetNumberOfStages()
             Dim threadSafeStageSettings As New List(Of Helical_Analysis_Settings)
 
@@ -636,7 +636,7 @@ Partial Module MOD_FitSettlementAnalysis
             End If
 
             ' Maximum elevation to consider for soil mutation
-            Dim maxEL As Double = pileBaseElevation + If(GeneralInfo().UnitSystem = 1, 10, 3)
+            Dim maxEL As Double = pileBaseElevation + If(MOD_3D_Project.GeneralInfo().UnitSystem = 1, 10, 3)
             Dim dz As Double = 0.5  ' Fixed step size for depth sampling
 
             Dim TestedLayers As New Dictionary(Of Integer, Integer)

@@ -135,9 +135,9 @@ Partial Module MOD_FitSettlementAnalysis
 
             ' Missing records and a load-test index outside the array both return Nothing, the
             ' same result as a failed fit.
-            If LoadTestRecords Is Nothing Then Return Nothing
+            If MOD_LoadTest.LoadTestRecords Is Nothing Then Return Nothing
             If DS.Stages(MyN).LoadTestIndex < 0 Then Return Nothing
-            If DS.Stages(MyN).LoadTestIndex > LoadTestRecords.GetUpperBound(0) Then Return Nothing
+            If DS.Stages(MyN).LoadTestIndex > MOD_LoadTest.LoadTestRecords.GetUpperBound(0) Then Return Nothing
 
             ' Get pile base elevation for this stage
             Dim pileTypeBaseElevation As Double = DS.Supports(0).Z() - DS.Supports(0).Lfree() - DS.Supports(0).Lfix()
@@ -149,9 +149,9 @@ Partial Module MOD_FitSettlementAnalysis
             ' Extract load-displacement curve for analysis
             Select Case g.SETTLEMENT_CURVE_TYPE
                 Case 0 ' Use envelope curve with controlled max settlement
-                    PYsettlement = LoadTestRecords(testIndex).ExtractEnvelopeWithMaxSettlement(5)
+                    PYsettlement = MOD_LoadTest.LoadTestRecords(testIndex).ExtractEnvelopeWithMaxSettlement(5)
                 Case 1 ' Use virgin curve only
-                    PYsettlement = LoadTestRecords(testIndex).ExtractVirginCurve()
+                    PYsettlement = MOD_LoadTest.LoadTestRecords(testIndex).ExtractVirginCurve()
                 ' The compression-only curve type is not fitted by this path, and callers receive
                 ' Nothing.
                 Case 2 ' Compression only
@@ -174,7 +174,7 @@ Partial Module MOD_FitSettlementAnalysis
             Soil.CopyArray(P3.Soils, myExpandedSoils)
 
             ' Copy the boring used by this section
-            Dim TempBoring As New Boring(False)
+            Dim TempBoring As New BoringHelpers.Boring(False)
             With P3.Borings(DS.BoringIndex)
                 .CopyTo(TempBoring, False, False)
             End With

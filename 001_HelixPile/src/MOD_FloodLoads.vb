@@ -24,7 +24,7 @@ Module MOD_FloodLoads
             ' degrees cosW is 0, the method carries on, and every velocity comes out 0.
             If cosW < 0 Then Exit Sub
 
-            Dim MySTAGE As Stage = DS.Stages(MyN)
+            Dim MySTAGE As MOD_StageClass.Stage = DS.Stages(MyN)
             Dim DistF As Double = Wres.RES.x
             Dim SideToCheck As Integer = -1 '-1 = left; +1 right
             Dim IsCoastal As Boolean = MySTAGE.FloodSettings.IsCoastal
@@ -40,9 +40,9 @@ Module MOD_FloodLoads
             Dim NewYr As Double = 0
             Dim GroundEL As Double = 0
 
-            NewY = Y_water(MyN, MySTAGE.Water, DistF, DistF)
+            NewY = MODwater.Y_water(MyN, MySTAGE.Water, DistF, DistF)
             NewYr = NewY
-            GroundEL = Y_Surface(DistF, MySTAGE) 'get ground EL at x
+            GroundEL = ModMain.Y_Surface(DistF, MySTAGE) 'get ground EL at x
 
             Dim WaterDepth As Double
             Select Case SideToCheck
@@ -275,7 +275,7 @@ Module MOD_FloodLoads
                                                              ByRef Bstructure As Double, ByRef FlowDirectionRAD As Double, ByRef ClearDistance As Double, ByRef ReferenceAngleRAD As Double)
 
 
-            Dim MySTAGE As Stage = DS.Stages(MyN)
+            Dim MySTAGE As MOD_StageClass.Stage = DS.Stages(MyN)
             Dim DistF As Double = MyPileX
             Dim localFlowAngleRAD As Double = FlowDirectionRAD
             ' This overwrites the value set on the line above. The angle is the pile plan angle
@@ -296,7 +296,7 @@ Module MOD_FloodLoads
                     SideToCheck = 1
             End Select
 
-            Dim NewY As Double = Y_water(MyN, DS.Stages(MyN).Water, DistF, DistF)
+            Dim NewY As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, DistF, DistF)
             ' Ground here is the Z of the pile stress point found at ground, not the surface
             ' profile the wall method reads.
             Dim Ry_sideX As Double = Wres.StressPoints(MyN).Z(Iindex)
@@ -593,7 +593,7 @@ Module MOD_FloodLoads
             Else
                 a = 1000
                 p_unit = 1 / 1000
-                p_unit = p_unit * DetermineUnitConvertorStress(2, MyI.UnitSystem)
+                p_unit = p_unit * ModMain.DetermineUnitConvertorStress(2, MyI.UnitSystem)
             End If
 
             ' Example in US units: 0.5 × 1.94 × 2 × 10² = 194 psf, which is 0.194 ksf. In metric,
@@ -652,7 +652,7 @@ Module MOD_FloodLoads
             Else
                 a = 1000
                 p_unit = 1 / 1000
-                p_unit = p_unit * DetermineUnitConvertorStress(2, MyI.UnitSystem)
+                p_unit = p_unit * ModMain.DetermineUnitConvertorStress(2, MyI.UnitSystem)
             End If
             ' This is the drag pressure times the loaded area B × Df, using the same density and
             ' unit factors as WaterDragPressure.
@@ -663,7 +663,7 @@ Module MOD_FloodLoads
                                            ByRef DR_SIDE As Integer, ByRef MyXML As MyXML_Result)
 
             If FL.DebrisImpactMode <> FloodAnalysisSettings.DebrisMode_None Then
-                For Each L As LineLoad In DS.LineLoads
+                For Each L As LineLoads.LineLoad In DS.LineLoads
                     If L.Type = 15 And L.IsOnWall AndAlso L.WallIndex = Windex Then
                         Exit Sub
                     End If
@@ -718,7 +718,7 @@ Module MOD_FloodLoads
         Public Shared Function DebrisImpactSmallVessel(ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result) As Double
             ' 0.8 × 57 = 45.6 kips before any metric conversion.
             Dim F As Double = 0.8 * 57 'force of 0.8 of 57 kips in kips ASCE 7-22 Eq. 5.4-19
-            If MyI.UnitSystem > 1 Then F = F * DetermineUnitConvertorForce(1, MyI.UnitSystem)
+            If MyI.UnitSystem > 1 Then F = F * ModMain.DetermineUnitConvertorForce(1, MyI.UnitSystem)
             MyXML.Add_SimpleEqual("F", "impact", Math.Round(F, MyI.RoundF), " from 0.8 x 57 kips ASCE 7-22 Eq. 5.4-19")
             Return F
         End Function
@@ -771,10 +771,10 @@ Module MOD_FloodLoads
             MyXML.Add_SimpleEqual("w", "debris", Math.Round(W, 2), " kips per ASCE 7-22 table")
             MyXML.Add_SimpleEqual("k", "e.debris", Math.Round(K, 2), " kips/ft per ASCE 7-22 table")
             If MyI.UnitSystem > 1 Then
-                W = W * DetermineUnitConvertorForce(1, MyI.UnitSystem)
+                W = W * ModMain.DetermineUnitConvertorForce(1, MyI.UnitSystem)
                 ' The table stiffness is per foot, so the force conversion is divided by 0.3048 ft
                 ' per m to give a value per metre.
-                K = K * (DetermineUnitConvertorForce(1, MyI.UnitSystem) / 0.3048)
+                K = K * (ModMain.DetermineUnitConvertorForce(1, MyI.UnitSystem) / 0.3048)
                 MyXML.Add_SimpleEqual("w", "debris", Math.Round(W, MyI.RoundF), MyI.UnitF & " per ASCE 7-22 table")
                 MyXML.Add_SimpleEqual("k", "e.debris", Math.Round(K, MyI.RoundF + 1), MyI.UnitF & "/" & MyI.UnitL & " per ASCE 7-22 table")
             End If
@@ -789,7 +789,7 @@ Module MOD_FloodLoads
                 Return dragCoeff
             Else
                 Dim sectionID As Integer = Wres.StressPoints(MyN).NHsectionID(iNODE)
-                Dim secA As ConcreteSection = NonHelicalSections(sectionID).GetConcreteSection
+                Dim secA As ConcreteSection = ModMain.NonHelicalSections(sectionID).GetConcreteSection
                 ' False is passed as the long-to-flow flag, so rectangular shape 0 gets 2.0 here,
                 ' not 1.6.
                 Dim Sidefriction As Boolean = False

@@ -93,12 +93,12 @@ Module MOD_FootingSettlements
             ' TensDir also serves as the minimum point-load grid spacing in both directions.
             Dim TensDir As Double = 2
             If DS.ProjectInfo.UnitSystem > 1 Then TensDir = 1
-            Dim WaterEL As Double = Water_EL(MyN, F.x, DS, -1)
-            Dim uF As Double = Water_UatXYZ(MyN, DS, x, F.z, y, DS.ProjectInfo)
+            Dim WaterEL As Double = MODwater.Water_EL(MyN, F.x, DS, -1)
+            Dim uF As Double = MODwater.Water_UatXYZ(MyN, DS, x, F.z, y, DS.ProjectInfo)
 
             Dim qult As Double = FootingCalculator.qULT(0, F, F.x, F.y, 0, B, tempUserCode, DS, TensDir, MySoils,
-                                                        SVE_BASE(MyN, x, F.z, WaterEL, uF, DS.Stages(MyN), B, False, DS.ProjectInfo.UnitSystem, MySoils, DS, False),
-                                                        Project3D) 'use FS=1 to find Qult
+                                                        ModMain.SVE_BASE(MyN, x, F.z, WaterEL, uF, DS.Stages(MyN), B, False, DS.ProjectInfo.UnitSystem, MySoils, DS, False),
+                                                        MOD_3D_Project.Project3D) 'use FS=1 to find Qult
             'now if the load method is point load, generate the list, adjust the loads
             'otherwise, use the plate load method
             Qfinal = qult
@@ -159,7 +159,7 @@ Module MOD_FootingSettlements
             Dim B As New MOD_BoringClass.Boring(False)
             B = DS.BoringAtX(x, MyN, MySoils)
 
-            Dim MySL As MODsoils.Soil = SoilAt_XYZ(MyN, x, F.z, DS, B, MySoils, tempUserCode, True, False, False, False, Project3D)
+            Dim MySL As MODsoils.Soil = ModMain.SoilAt_XYZ(MyN, x, F.z, DS, B, MySoils, tempUserCode, True, False, False, False, MOD_3D_Project.Project3D)
             'now compute the modulus of sibgrade reaction from this layer
             Return 32 * (1 - MySL.v) * MySL.E / 2 / (1 + MySL.v) / (7 - 8 * MySL.v)
 
@@ -247,7 +247,7 @@ Module MOD_FootingSettlements
                                                 ByRef Zfoot As Double, ByRef Bwidth As Double, ByRef qBearing As Double, OptCorrectionModeEXP As Integer, ByRef qBearRatio As Double) As Double
             'initialize the MySC with the soil column elements
             Dim OptOnlyPosQincrement As Boolean = True 'flag to indicate that only positive stress increments are considered in the model. false would add up both unloading and loading increments
-            Dim YsurG As Double = Y_SurfaceGeneral(MyN, x, DS)
+            Dim YsurG As Double = ModMain.Y_SurfaceGeneral(MyN, x, DS)
             Dim MySC As New List(Of SimpleSoilCol)
             ' The column is rebuilt at every call, so no element state carries over between load
             ' steps.
@@ -373,14 +373,14 @@ Module MOD_FootingSettlements
                     Col.zBot = Col.zTop - DL
                     Col.z = 0.5 * (Col.zBot + Col.zTop)
                     Col.DL = DL
-                    Dim WaterEL As Double = Water_EL(MyN, DS.Stages(MyN).Water, x)
-                    Dim U As Double = Water_UatXYZ(0, DS, x, Col.z, y, DS.ProjectInfo)
+                    Dim WaterEL As Double = MODwater.Water_EL(MyN, DS.Stages(MyN).Water, x)
+                    Dim U As Double = MODwater.Water_UatXYZ(0, DS, x, Col.z, y, DS.ProjectInfo)
                     ' svo is taken at stage 0 and sv at stage MyN, so svPast is the initial stress
                     ' times the layer OCR.
-                    Col.svo = SVE_BASE(0, x, Col.z, WaterEL, U, DS.Stages(MyN), B, True, DS.ProjectInfo.UnitSystem, MySoils, DS, True)
+                    Col.svo = ModMain.SVE_BASE(0, x, Col.z, WaterEL, U, DS.Stages(MyN), B, True, DS.ProjectInfo.UnitSystem, MySoils, DS, True)
                     Col.svPast = Col.svo * B.OCR(iL)
-                    Col.u = Water_UatXYZ(MyN, DS, x, Col.z, Col.y, DS.ProjectInfo)
-                    Col.sv = SVE_BASE(MyN, x, Col.z, WaterEL, Col.u, DS.Stages(MyN), B, True, DS.ProjectInfo.UnitSystem, MySoils, DS, True)
+                    Col.u = MODwater.Water_UatXYZ(MyN, DS, x, Col.z, Col.y, DS.ProjectInfo)
+                    Col.sv = ModMain.SVE_BASE(MyN, x, Col.z, WaterEL, Col.u, DS.Stages(MyN), B, True, DS.ProjectInfo.UnitSystem, MySoils, DS, True)
                     ' svMax keeps the larger of the past and current stress, so a stage that
                     ' raises the stress is treated as normally loaded.
                     Col.svMax = Max(Col.svPast, Col.sv)
@@ -393,7 +393,7 @@ Module MOD_FootingSettlements
                     ' OCR is measured against the current stress and stays 1 when sv <= 0.
                     If Col.sv > 0 Then Col.OCR = Col.svMax / Col.sv
                     'now set the soil parameters from the boring a point that matters maybe...
-                    Dim MySL As MODsoils.Soil = SoilAt_Stage(DS.Stages(MyN), B, tempUserCode, True, False, MySoils(Col.SoilIndx))
+                    Dim MySL As MODsoils.Soil = ModMain.SoilAt_Stage(DS.Stages(MyN), B, tempUserCode, True, False, MySoils(Col.SoilIndx))
                     Col.PHIrad = MySL.FR
                     Col.c = MySL.c * DS.ProjectInfo.ConvC
                     Col.v = MySL.v

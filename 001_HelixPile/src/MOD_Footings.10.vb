@@ -508,7 +508,7 @@ Partial Module MOD_Footings
                         F += l.GetTotalLoad(MyN)
                     End If
                 Next
-                For Each l As AreaLoad In MyAreaLoads
+                For Each l As MOD_AreaLoad.AreaLoad In MyAreaLoads
                     ' Each area load adds its pressure for this stage times the area returned for
                     ' this footing.
                     F += l.q(MyN) * l.GetArea(Me)

@@ -373,7 +373,7 @@ Partial Module MOD_Footings
             Dim Deltax As Double = 5
             ' The margin is 5 drawing units, or 1.5 when UnitSystem > 1. It also keeps both ranges
             ' above zero, so the scale division below never divides by zero.
-            If GeneralInfo.UnitSystem > 1 Then Deltax = 1.5
+            If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then Deltax = 1.5
             Dim MyXvalues() As Double
             Dim Myyvalues() As Double
             GeneratePathPTS(MyXvalues, Myyvalues, True, False)
@@ -393,8 +393,8 @@ Partial Module MOD_Footings
             NewScale = Math.Min(MyWidth / (MyGraph.Xmax - MyGraph.Xmin), MyHeight / (MyGraph.Ymax - MyGraph.Ymin))
 
 
-            Plan_Scales(MyGraph, x, y, NewScale, MyWidth, MyHeight)
-            DrawPlan(g, System.Drawing.Color.LightGray, MyN, MyGraph, 0, 0, NewScale, True, True, Project3D.GeneralInfo, OptDrawMesh, MySlabFEMresults, DS, LAT_RES,
+            MOD_Draw2DPlan.Plan_Scales(MyGraph, x, y, NewScale, MyWidth, MyHeight)
+            DrawPlan(g, System.Drawing.Color.LightGray, MyN, MyGraph, 0, 0, NewScale, True, True, MOD_3D_Project.Project3D.GeneralInfo, OptDrawMesh, MySlabFEMresults, DS, LAT_RES,
                     False, False, False, 0, False, DrawHelicalPileResults.ShowLocalReactions)
         End Sub
         Public Sub DrawReportPlanReinforcements(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef DS As MOD_DesignSection.DesignSection,
@@ -405,7 +405,7 @@ Partial Module MOD_Footings
             Dim NewScale As Double
 
             Dim Deltax As Double = 5
-            If GeneralInfo.UnitSystem > 1 Then Deltax = 1.5
+            If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then Deltax = 1.5
             Dim MyXvalues() As Double
             Dim Myyvalues() As Double
             GeneratePathPTS(MyXvalues, Myyvalues, True, False)
@@ -421,8 +421,8 @@ Partial Module MOD_Footings
             NewScale = Math.Min(MyWidth / (MyGraph.Xmax - MyGraph.Xmin), MyHeight / (MyGraph.Ymax - MyGraph.Ymin))
 
 
-            Plan_Scales(MyGraph, x, y, NewScale, MyWidth, MyHeight)
-            DrawPlan(g, System.Drawing.Color.LightYellow, MyN, MyGraph, 0, 0, NewScale, False, True, Project3D.GeneralInfo, OptDrawMesh, MySlabFEMresults, DS, LAT_RES,
+            MOD_Draw2DPlan.Plan_Scales(MyGraph, x, y, NewScale, MyWidth, MyHeight)
+            DrawPlan(g, System.Drawing.Color.LightYellow, MyN, MyGraph, 0, 0, NewScale, False, True, MOD_3D_Project.Project3D.GeneralInfo, OptDrawMesh, MySlabFEMresults, DS, LAT_RES,
                      ShowStrips, ShowBotR, ShowTopR, SlabResultVis, ShowRnames,
                      DrawHelicalPileResults.ShowLocalReactions
                      )
@@ -547,12 +547,12 @@ Partial Module MOD_Footings
                 ' Inactive stages show N/A and their load arrays are not read.
                 If Me.IsActive(i) Then
                     a(1, j) = "Yes"
-                    a(2, j) = Math.Round(Me.P(i), Project3D.GeneralInfo.RoundF)
-                    a(3, j) = Math.Round(Me.Vx(i), Project3D.GeneralInfo.RoundF)
-                    a(4, j) = Math.Round(Me.Vy(i), Project3D.GeneralInfo.RoundF)
-                    a(5, j) = Math.Round(Me.Mx(i), Project3D.GeneralInfo.RoundM)
-                    a(6, j) = Math.Round(Me.Myy(i), Project3D.GeneralInfo.RoundM)
-                    a(7, j) = Math.Round(Me.Torsion(i), Project3D.GeneralInfo.RoundM)
+                    a(2, j) = Math.Round(Me.P(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    a(3, j) = Math.Round(Me.Vx(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    a(4, j) = Math.Round(Me.Vy(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    a(5, j) = Math.Round(Me.Mx(i), MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+                    a(6, j) = Math.Round(Me.Myy(i), MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+                    a(7, j) = Math.Round(Me.Torsion(i), MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                 Else
                     a(1, j) = "No"
                     a(2, j) = "N/A"

@@ -116,10 +116,10 @@ Partial Module MOD_Footings
                     Dim SlabResult As Double
                     ' ModelType 0 reads from this footing's own mesh results. Any other type reads
                     ' the slab of pile group id in the systematic model.
-                    If (DesignSections(nDesignSection).ModelType = 0) Then
+                    If (MOD_3D_Project.DesignSections(nDesignSection).ModelType = 0) Then
                         SlabResult = CapMeshResults(MyN).getMxxslabValue(xP, yAVE)
                     Else
-                        SlabResult = DesignSections(nDesignSection).systematicFEMmodel.pilegroups(Me.id).slab.getMxslabValue(MyN, xP, yAVE)
+                        SlabResult = MOD_3D_Project.DesignSections(nDesignSection).systematicFEMmodel.pilegroups(Me.id).slab.getMxslabValue(MyN, xP, yAVE)
                     End If
                     ' NaN means no mesh result at that x. Such points are dropped, so a curve may
                     ' have fewer samples than the loop produced.
@@ -131,7 +131,7 @@ Partial Module MOD_Footings
 
                 ' At least two points are needed to form a line.
                 If xPath.Count > 1 Then
-                    Draw_Along_Points(g, yDrawPixel, xPath, yPath, MyG, SCL, Xo, Yo, myfillbrush, MyPen, 0, UnitDraw, ShowMinMaxB, Project3D.GeneralInfo.RoundM)
+                    Draw_Along_Points(g, yDrawPixel, xPath, yPath, MyG, SCL, Xo, Yo, myfillbrush, MyPen, 0, UnitDraw, ShowMinMaxB, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                 End If
             Next
 
@@ -156,10 +156,10 @@ Partial Module MOD_Footings
                     xP = xINTERSECT(kk) + i * (xINTERSECT(kk + 1) - xINTERSECT(kk)) / MeshPathPoints
 
                     Dim SlabResult As Double
-                    If (DesignSections(nDesignSection).ModelType = 0) Then
+                    If (MOD_3D_Project.DesignSections(nDesignSection).ModelType = 0) Then
                         SlabResult = CapMeshResults(MyN).getMyyslabValue(xP, yAVE)
                     Else
-                        SlabResult = DesignSections(nDesignSection).systematicFEMmodel.pilegroups(Me.id).slab.getMyslabValue(MyN, xP, yAVE)
+                        SlabResult = MOD_3D_Project.DesignSections(nDesignSection).systematicFEMmodel.pilegroups(Me.id).slab.getMyslabValue(MyN, xP, yAVE)
                     End If
                     If Not (Double.IsNaN(SlabResult)) Then
                         xPath.Add(xP)
@@ -168,7 +168,7 @@ Partial Module MOD_Footings
                 Next
 
                 If xPath.Count > 1 Then
-                    Draw_Along_Points(g, yDrawPixel, xPath, yPath, MyG, SCL, Xo, Yo, myfillbrush, MyPen, 0, UnitDraw, ShowMinMaxB, Project3D.GeneralInfo.RoundM)
+                    Draw_Along_Points(g, yDrawPixel, xPath, yPath, MyG, SCL, Xo, Yo, myfillbrush, MyPen, 0, UnitDraw, ShowMinMaxB, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                 End If
             Next
 
@@ -194,10 +194,10 @@ Partial Module MOD_Footings
 
                     Dim SlabResult As Double
 
-                    If (DesignSections(nDesignSection).ModelType = 0) Then
+                    If (MOD_3D_Project.DesignSections(nDesignSection).ModelType = 0) Then
                         SlabResult = CapMeshResults(MyN).getDzslabValue(xP, yAVE)
                     Else
-                        SlabResult = DesignSections(nDesignSection).systematicFEMmodel.pilegroups(Me.id).slab.getDZslabValue(MyN, xP, yAVE)
+                        SlabResult = MOD_3D_Project.DesignSections(nDesignSection).systematicFEMmodel.pilegroups(Me.id).slab.getDZslabValue(MyN, xP, yAVE)
                     End If
                     If Not (Double.IsNaN(SlabResult)) Then
                         xPath.Add(xP)
@@ -207,7 +207,7 @@ Partial Module MOD_Footings
                 Next
 
                 If xPath.Count > 1 Then
-                    Draw_Along_Points(g, yDrawPixel, xPath, yPath, MyG, SCL, Xo, Yo, myfillbrush, MyPen, 0, UnitDraw, ShowMinMaxB, Project3D.GeneralInfo.RoundM)
+                    Draw_Along_Points(g, yDrawPixel, xPath, yPath, MyG, SCL, Xo, Yo, myfillbrush, MyPen, 0, UnitDraw, ShowMinMaxB, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                 End If
 
             Next
@@ -232,10 +232,10 @@ Partial Module MOD_Footings
                     xP = xINTERSECT(kk) + i * (xINTERSECT(kk + 1) - xINTERSECT(kk)) / MeshPathPoints
 
                     Dim SlabResult As Double
-                    If (DesignSections(nDesignSection).ModelType = 0) Then
+                    If (MOD_3D_Project.DesignSections(nDesignSection).ModelType = 0) Then
                         SlabResult = CapMeshResults(MyN).getqxslabValue(xP, yAVE)
                     Else
-                        SlabResult = DesignSections(nDesignSection).systematicFEMmodel.pilegroups(Me.id).slab.getQxslabValue(MyN, xP, yAVE)
+                        SlabResult = MOD_3D_Project.DesignSections(nDesignSection).systematicFEMmodel.pilegroups(Me.id).slab.getQxslabValue(MyN, xP, yAVE)
                     End If
                     If Not (Double.IsNaN(SlabResult)) Then
                         xPath.Add(xP)
@@ -244,7 +244,7 @@ Partial Module MOD_Footings
                 Next
 
                 If xPath.Count > 1 Then
-                    Draw_Along_Points(g, yDrawPixel, xPath, yPath, MyG, SCL, Xo, Yo, myfillbrush, MyPen, 0, UnitDraw, ShowMinMaxB, Project3D.GeneralInfo.RoundM)
+                    Draw_Along_Points(g, yDrawPixel, xPath, yPath, MyG, SCL, Xo, Yo, myfillbrush, MyPen, 0, UnitDraw, ShowMinMaxB, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                 End If
             Next
 
@@ -269,10 +269,10 @@ Partial Module MOD_Footings
                     xP = xINTERSECT(kk) + i * (xINTERSECT(kk + 1) - xINTERSECT(kk)) / MeshPathPoints
 
                     Dim SlabResult As Double
-                    If (DesignSections(nDesignSection).ModelType = 0) Then
+                    If (MOD_3D_Project.DesignSections(nDesignSection).ModelType = 0) Then
                         SlabResult = CapMeshResults(MyN).getqyslabValue(xP, yAVE)
                     Else
-                        SlabResult = DesignSections(nDesignSection).systematicFEMmodel.pilegroups(Me.id).slab.getQyslabValue(MyN, xP, yAVE)
+                        SlabResult = MOD_3D_Project.DesignSections(nDesignSection).systematicFEMmodel.pilegroups(Me.id).slab.getQyslabValue(MyN, xP, yAVE)
                     End If
                     If Not (Double.IsNaN(SlabResult)) Then
                         xPath.Add(xP)
@@ -281,7 +281,7 @@ Partial Module MOD_Footings
                 Next
 
                 If xPath.Count > 1 Then
-                    Draw_Along_Points(g, yDrawPixel, xPath, yPath, MyG, SCL, Xo, Yo, myfillbrush, MyPen, 0, UnitDraw, ShowMinMaxB, Project3D.GeneralInfo.RoundM)
+                    Draw_Along_Points(g, yDrawPixel, xPath, yPath, MyG, SCL, Xo, Yo, myfillbrush, MyPen, 0, UnitDraw, ShowMinMaxB, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                 End If
             Next
 
@@ -315,7 +315,7 @@ Partial Module MOD_Footings
                 Next
 
                 If xPath.Count > 1 Then
-                    Draw_Along_Points(g, yDrawPixel, xPath, yPath, MyG, SCL, Xo, Yo, myfillbrush, MyPen, 0, UnitDraw, ShowMinMaxB, Project3D.GeneralInfo.RoundM)
+                    Draw_Along_Points(g, yDrawPixel, xPath, yPath, MyG, SCL, Xo, Yo, myfillbrush, MyPen, 0, UnitDraw, ShowMinMaxB, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                 End If
             Next
 

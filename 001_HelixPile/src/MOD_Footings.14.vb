@@ -88,9 +88,9 @@ Partial Module MOD_Footings
             ' Any lookup failure, such as an index out of range, returns "N/A".
             Try
                 If Me.MyPile.IsHelical = True Then
-                    Return HelicalAnchors(MyPile.MyPile.Index).Name
+                    Return ModMain.HelicalAnchors(MyPile.MyPile.Index).Name
                 Else
-                    Return NonHelicalSections(Me.MyPile.MyPile.Li(0).NonHelicalIndex).Name
+                    Return ModMain.NonHelicalSections(Me.MyPile.MyPile.Li(0).NonHelicalIndex).Name
 
                 End If
             Catch ex As Exception

@@ -133,7 +133,7 @@ Partial Module MOD_Footings
                 ' Errors from the pile side view are swallowed, so the footing outline and labels
                 ' are still drawn.
                 Try
-                    DrawSideViewPiles(g, MyG, MyN, Xo, Yo, MyI, NonHelicalSections, HelicalAnchors, ShowTransparentModel, ShowTransparentLevel, MyFontSmall, 0, OptConsiderYlims, y1Min, y1Max, OptShowPileNames)
+                    DrawSideViewPiles(g, MyG, MyN, Xo, Yo, MyI, ModMain.NonHelicalSections, ModMain.HelicalAnchors, ShowTransparentModel, ShowTransparentLevel, MyFontSmall, 0, OptConsiderYlims, y1Min, y1Max, OptShowPileNames)
                 Catch ex As Exception
 
                 End Try
@@ -155,12 +155,12 @@ Partial Module MOD_Footings
                 ' Zero components are left out. A second text line is started only when My or Vy
                 ' is nonzero. If a stage index is missing, the text built so far is still drawn.
                 Try
-                    If Me.P(MyN) <> 0 Then txt = Math.Round(Me.P(MyN), MyI.RoundF) : txt = "P= " + txt + GeneralInfo().UnitF
-                    If Me.Mx(MyN) <> 0 Then txt += " Mx= " & Math.Round(Me.Mx(MyN), MyI.RoundM) & GeneralInfo().UnitM
-                    If Me.Vx(MyN) <> 0 Then txt += " Vx= " & Math.Round(Me.Vx(MyN), MyI.RoundM) & GeneralInfo().UnitF
+                    If Me.P(MyN) <> 0 Then txt = Math.Round(Me.P(MyN), MyI.RoundF) : txt = "P= " + txt + MOD_3D_Project.GeneralInfo().UnitF
+                    If Me.Mx(MyN) <> 0 Then txt += " Mx= " & Math.Round(Me.Mx(MyN), MyI.RoundM) & MOD_3D_Project.GeneralInfo().UnitM
+                    If Me.Vx(MyN) <> 0 Then txt += " Vx= " & Math.Round(Me.Vx(MyN), MyI.RoundM) & MOD_3D_Project.GeneralInfo().UnitF
                     If Me.Myy(MyN) <> 0 Or Me.Vy(MyN) <> 0 Then txt += vbNewLine
-                    If Me.Myy(MyN) <> 0 Then txt += " My= " & Math.Round(Me.Myy(MyN), MyI.RoundM) & GeneralInfo().UnitM
-                    If Me.Vy(MyN) <> 0 Then txt += " Vy= " & Math.Round(Me.Vy(MyN), MyI.RoundM) & GeneralInfo().UnitF
+                    If Me.Myy(MyN) <> 0 Then txt += " My= " & Math.Round(Me.Myy(MyN), MyI.RoundM) & MOD_3D_Project.GeneralInfo().UnitM
+                    If Me.Vy(MyN) <> 0 Then txt += " Vy= " & Math.Round(Me.Vy(MyN), MyI.RoundM) & MOD_3D_Project.GeneralInfo().UnitF
                 Catch ex As Exception
                 End Try
                 Dim sz As SizeF = g.MeasureString(txt, MyFont1)
@@ -409,7 +409,7 @@ Partial Module MOD_Footings
                             End If
                             ' A Double in an If is converted to Boolean, so a zero total draws no
                             ' leader.
-                            If dist Then DrawLeaderFrom(g, xText, yText, 25, angle, 5, 0, Math.Round(dist, Project3D.GeneralInfo.RoundF) & GeneralInfo().UnitF, System.Drawing.Pens.Red, MyFontMedium, 0)
+                            If dist Then DrawLeaderFrom(g, xText, yText, 25, angle, 5, 0, Math.Round(dist, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitF, System.Drawing.Pens.Red, MyFontMedium, 0)
                         End If
                         If MyLoad.TotalLoadYmax IsNot Nothing Then
                             If Math.Abs(MyLoad.TotalLoadYmax(MyN)) > Math.Abs(MyLoad.TotalLoadYmin(MyN)) Then
@@ -420,7 +420,7 @@ Partial Module MOD_Footings
                                 dist = Math.Abs(MyLoad.TotalLoadYmax(MyN))
                                 If MyLoad.TotalLoadYmin(MyN) < 0 Then angle = Math.PI + Math.PI / 2 Else angle = Math.PI / 2
                             End If
-                            If dist Then DrawLeaderFrom(g, xText, yText, 25, angle, 5, 0, Math.Round(dist, Project3D.GeneralInfo.RoundF) & GeneralInfo().UnitF, System.Drawing.Pens.Red, MyFontMedium, 0)
+                            If dist Then DrawLeaderFrom(g, xText, yText, 25, angle, 5, 0, Math.Round(dist, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitF, System.Drawing.Pens.Red, MyFontMedium, 0)
                         End If
                     Next
                 End If

@@ -515,7 +515,7 @@ Partial Module MOD_Footings
 
                 For j = 0 To graphicObjectsSlab.Count - 1
                     graphicObjectsSlab(j).drawWire()
-                    If DesignSections(currentDS).IsCalculated And IsNothing(graphicObjectsSlab(j).texcoords) = False Then
+                    If MOD_3D_Project.DesignSections(currentDS).IsCalculated And IsNothing(graphicObjectsSlab(j).texcoords) = False Then
                         ' The texture coordinate array is enabled only around the textured draw.
                         ' Other objects must not pick it up.
                         GL.EnableClientState(ArrayCap.TextureCoordArray)
@@ -533,7 +533,7 @@ Partial Module MOD_Footings
             If graphicObjects3dSoil.Count > 0 Then
                 For j = 0 To graphicObjects3dSoil.Count - 1
                     graphicObjects3dSoil(j).drawWire()
-                    If DesignSections(currentDS).IsCalculated And IsNothing(graphicObjects3dSoil(j).texcoords) = False Then
+                    If MOD_3D_Project.DesignSections(currentDS).IsCalculated And IsNothing(graphicObjects3dSoil(j).texcoords) = False Then
                         GL.EnableClientState(ArrayCap.TextureCoordArray)
                         graphicObjects3dSoil(j).drawGraphicsOpacity(1)
                         GL.DisableClientState(ArrayCap.TextureCoordArray)

@@ -36,7 +36,7 @@ Partial Module MOD_Footings
             'currentstage corresponds to the index of the pilecap res
             Me.graphicObjectsSlab.Clear()
             Me.graphicsObjectsSlabReinf.Clear()
-            Dim DS As DesignSection = MOD_3D_Project.DesignSections(currentDS)
+            Dim DS As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(currentDS)
             If Not DS.IsCalculated Then
                 'update slab transparent slab for areas      
                 Dim wireoffset As Double = 0
@@ -86,7 +86,7 @@ Partial Module MOD_Footings
         Public Sub updateRebarSet3D(ByRef L As List(Of MOD_SlabStrip.Rebar3D))
             Dim r As Double
             For Each R0 In L
-                r = R0.R.D * GeneralInfo.ConvDX
+                r = R0.R.D * MOD_3D_Project.GeneralInfo.ConvDX
                 Dim ccx As New List(Of Double), cxy As New List(Of Double), cxZ As New List(Of Double)
                 Dim ND As MOD_RC_Slab.Node3D
                 For Each ND In R0.N
@@ -105,7 +105,7 @@ Partial Module MOD_Footings
             'currentstage corresponds to the index of the pilecap res
             Me.graphicObjects3dSoil.Clear()
 
-            Dim DS As DesignSection = MOD_3D_Project.DesignSections(currentDS)
+            Dim DS As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(currentDS)
             If Not DS.IsCalculated Then
                 Exit Sub
             End If

@@ -73,7 +73,7 @@ Partial Module MOD_Footings
             For Each lG In MyLoads
                 lG.AddStage()
             Next
-            For Each al As AreaLoad In MyAreaLoads
+            For Each al As MOD_AreaLoad.AreaLoad In MyAreaLoads
                 al.AddStage()
             Next
             For Each a1 As LinearLoad In MyLinearLoads
@@ -210,7 +210,7 @@ Partial Module MOD_Footings
             F2.RigidPerimeterConnection = RigidPerimeterConnection
             ' This clamps this footing's own index to the last steel entry before handing it to
             ' the copy.
-            SteelMatIndex = Min(SteelMatIndex, Steel.GetUpperBound(0))
+            SteelMatIndex = Min(SteelMatIndex, ModMain.Steel.GetUpperBound(0))
             F2.SteelMatIndex = SteelMatIndex
             F2.MaterialType = MaterialType
             Dim ns As Integer
@@ -256,7 +256,7 @@ Partial Module MOD_Footings
 
             F2.MyAreaLoads.Clear()
             For Each al In MyAreaLoads
-                Dim AL3 As New AreaLoad
+                Dim AL3 As New MOD_AreaLoad.AreaLoad
                 al.Copy(AL3)
                 F2.MyAreaLoads.Add(AL3)
             Next
@@ -350,7 +350,7 @@ Partial Module MOD_Footings
             For Each lg In MyLoads
                 lg.DeleteStage(MyN)
             Next
-            For Each al As AreaLoad In MyAreaLoads
+            For Each al As MOD_AreaLoad.AreaLoad In MyAreaLoads
                 al.DeleteStage(MyN)
             Next
             For Each al As LinearLoad In MyLinearLoads
@@ -446,13 +446,13 @@ Partial Module MOD_Footings
         Public Function returnWeightPressure()
             Dim gamaMaterial As Double
             'material unit weight
-            ConcMatIndex = Min(ConcMatIndex, Concrete.GetUpperBound(0))
-            SteelMatIndex = Min(SteelMatIndex, Steel.GetUpperBound(0))
+            ConcMatIndex = Min(ConcMatIndex, ModMain.Concrete.GetUpperBound(0))
+            SteelMatIndex = Min(SteelMatIndex, ModMain.Steel.GetUpperBound(0))
             Select Case MaterialType
                 Case Materials.Concrete
-                    gamaMaterial = Concrete(ConcMatIndex).g
+                    gamaMaterial = ModMain.Concrete(ConcMatIndex).g
                 Case Materials.Steel
-                    gamaMaterial = Steel(SteelMatIndex).g
+                    gamaMaterial = ModMain.Steel(SteelMatIndex).g
             End Select
             Return T * gamaMaterial
         End Function

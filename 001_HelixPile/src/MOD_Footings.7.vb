@@ -607,15 +607,15 @@ Partial Module MOD_Footings
             ' For files older than each gate, ElasticityEquation defaults to 0 and
             ' PileCapLatLoadSharePercent to 33. PilesAreFixed keeps its prior value.
             If MyVER >= 12.23 Then
-                Me.ElasticityEquation = CInt(GetTextToCharNew(s, NL, vbCr))
+                Me.ElasticityEquation = CInt(ModMain.GetTextToCharNew(s, NL, vbCr))
             Else
                 Me.ElasticityEquation = 0
             End If
             If MyVER >= 18.05 Then
-                Me.PilesAreFixed = CBool(GetTextToCharNew(s, NL, vbCr))
+                Me.PilesAreFixed = CBool(ModMain.GetTextToCharNew(s, NL, vbCr))
             End If
             If MyVER >= 18.06 Then
-                Me.PileCapLatLoadSharePercent = CDbl(GetTextToCharNew(s, NL, vbCr))
+                Me.PileCapLatLoadSharePercent = CDbl(ModMain.GetTextToCharNew(s, NL, vbCr))
             Else
                 Me.PileCapLatLoadSharePercent = 33
             End If
@@ -623,7 +623,7 @@ Partial Module MOD_Footings
             ' piles. Piles must not be Nothing.
             Me.Piles.Clear()
             If MyVER >= 18.03 Then
-                Dim Npiles As Integer = CInt(GetTextToCharNew(s, NL, vbCr))
+                Dim Npiles As Integer = CInt(ModMain.GetTextToCharNew(s, NL, vbCr))
                 If Npiles >= 0 Then
                     Dim Nstart As Integer = NL
                     ' This skips the " " + vbCrLf line written ahead of the XML.
@@ -651,7 +651,7 @@ Partial Module MOD_Footings
                 sWxor.Encoding = New System.Text.UTF8Encoding
                 Dim sW As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(sMemberPilesXMLString, sWxor)
                 sW.WriteStartElement("FootingPiles")
-                sW.WriteAttributeString("Version", CStr(MyVersion))
+                sW.WriteAttributeString("Version", CStr(ModMain.MyVersion))
                 For I As Integer = 0 To Me.Piles.Count - 1
                     Me.Piles(I).WriteToXML(sW)
                 Next I

@@ -92,7 +92,7 @@ Partial Module MOD_Footings
             w.WriteStartElement("FootingPiles")
             ' The pile block is tagged with MyVersion so the pile entries carry the format they
             ' were written in.
-            w.WriteAttributeString("Version", MyVersion)
+            w.WriteAttributeString("Version", ModMain.MyVersion)
             If Piles.Count > 0 Then
                 For i = 0 To Piles.Count - 1
                     Piles(i).WriteToXML(w)

@@ -165,7 +165,7 @@ Partial Module MOD_Footings
                 FF(i).DrawOnRotatedAxis(g, MyG.ScaleX, MyG.ScaleY, MyG, MyN, Xo, Yo, MyI, True, True, DS.AngleFromY, 0, 0)
                 ' draw the piles as if they were following the plan view
                 If FF(i).IsActive(MyN) = True And FF(i).Piles.Count > 0 Then
-                    FF(i).DrawSideViewPiles(g, MyG, MyN, Xo, Yo, MyI, NonHelicalSections, HelicalAnchors, ModMain.ShowTransparentModel, ModMain.ShowTransparentLevel, ModMain.MyFontSmall, 0, ConsiderYlims, y1Min, y1Max, False)
+                    FF(i).DrawSideViewPiles(g, MyG, MyN, Xo, Yo, MyI, ModMain.NonHelicalSections, ModMain.HelicalAnchors, ModMain.ShowTransparentModel, ModMain.ShowTransparentLevel, ModMain.MyFontSmall, 0, ConsiderYlims, y1Min, y1Max, False)
 
                 End If
             End With

@@ -293,7 +293,7 @@ Module MOD_GRPD_Design_Codes
             ' The 3132 constant is applied to unit system 1 values, so Fy and E are converted
             ' first.
             If MyI.UnitSystem <> 1 Then
-                Dim MyC As UnitConversion = DetermineUnitConvertor(MyI.UnitSystem, 1)
+                Dim MyC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
                 Fy = MyC.fc * Fy
                 E = E * MyC.fc
             End If
@@ -316,7 +316,7 @@ Module MOD_GRPD_Design_Codes
             Dim DBARMAX As Double = 0.375
 
             If MyI.UnitSystem > 1 Then
-                Dim MyC As UnitConversion = DetermineUnitConvertor(1, MyI.UnitSystem)
+                Dim MyC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
                 MAXDIAM = MAXDIAM * MyC.Dx
                 DBARMIN = DBARMIN * MyC.Dx
                 DBARMIN = Math.Round(DBARMIN, 6)
@@ -334,7 +334,7 @@ Module MOD_GRPD_Design_Codes
         Public Shared Function MinShearReinSpacing(ByRef C As ConcreteSection, ByRef MyI As ProjectInformation) As Double
             Dim Min1 As Double = 1.0
             If MyI.UnitSystem > 1 Then
-                Dim MyC As UnitConversion = DetermineUnitConvertor(1, MyI.UnitSystem)
+                Dim MyC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
                 Min1 = Min1 * MyC.Dx
             End If
             ' For example, Db = 0.5 gives 1.5 in unit system 1.
@@ -365,14 +365,14 @@ Module MOD_GRPD_Design_Codes
             Dim Minff1 As Double
             Dim Minff2 As Double
             Dim MaxMinff As Double
-            Dim MyC As UnitConversion
+            Dim MyC As ModMain.UnitConversion
 
             ' Minff1 first holds the factored bar stress, always with the service, in-ground
             ' factor of 0.21.
             Minff1 = Fy * Return_PHI_MAT(True, True)
 
             If MyI.UnitSystem > 1 Then
-                MyC = DetermineUnitConvertor(MyI.UnitSystem, 1)
+                MyC = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
                 fc = fc * MyC.fc
                 Minff1 = Minff1 * MyC.fc
                 S = S * MyC.Dx
@@ -387,7 +387,7 @@ Module MOD_GRPD_Design_Codes
 
             MaxMinff = Math.Max(Minff2, Minff1)
             If MyI.UnitSystem <> 1 Then
-                MyC = DetermineUnitConvertor(1, MyI.UnitSystem)
+                MyC = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
                 ' The area is converted back from unit system 1 with the area factor.
                 MaxMinff = MaxMinff * MyC.A
 
@@ -402,7 +402,7 @@ Module MOD_GRPD_Design_Codes
             Dim Min15 As Double
             Dim Min30 As Double
             Dim OTHER As Double
-            Dim MyC As UnitConversion
+            Dim MyC As ModMain.UnitConversion
             Min15 = c.H
             Min30 = 12.0#
             ' For example, a rectangle with H = 24 and dv = 20 gives min(24, 12, 5) = 5.
@@ -421,7 +421,7 @@ Module MOD_GRPD_Design_Codes
             End Select
 
             If MyI.UnitSystem > 1 Then
-                MyC = DetermineUnitConvertor(1, MyI.UnitSystem)
+                MyC = ModMain.DetermineUnitConvertor(1, MyI.UnitSystem)
                 ' Only the fixed 12 or 6 limit is converted. H, Tw, Tf and the dv or R terms
                 ' already come in section units.
                 Min30 = Min30 * MyC.Dx

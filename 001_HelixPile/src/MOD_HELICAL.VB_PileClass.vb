@@ -61,13 +61,13 @@ Partial Module MOD_PileClass
 
             Dim MyPmin As Double = 0.0#
             If DS.Stages(MyN).LoadTestIndex >= 0 Then
-                If LoadTestRecords.Length > 0 Then
+                If MOD_LoadTest.LoadTestRecords.Length > 0 Then
                     Dim R As Double
-                    R = Array_FindMax(LoadTestRecords(DS.Stages(MyN).LoadTestIndex).PY.P)
+                    R = Array_FindMax(MOD_LoadTest.LoadTestRecords(DS.Stages(MyN).LoadTestIndex).PY.P)
                     myXMAX = System.Math.Max(myXMAX, R)
                     ' MyPmin holds the smallest test settlement (y), not a load. It only feeds the
                     ' uplift Y range.
-                    MyPmin = Array_FindMin(LoadTestRecords(DS.Stages(MyN).LoadTestIndex).PY.y)
+                    MyPmin = Array_FindMin(MOD_LoadTest.LoadTestRecords(DS.Stages(MyN).LoadTestIndex).PY.y)
                 End If
             End If
 
@@ -221,11 +221,11 @@ Partial Module MOD_PileClass
             End With
 
             If DrawMyResults(36) Then
-                If IsNothing(LoadTestRecords) = False Then
+                If IsNothing(MOD_LoadTest.LoadTestRecords) = False Then
                     Dim MyIndex As Integer = DS.Stages(MyN).LoadTestIndex
 
-                    If MyIndex >= 0 And MyIndex <= LoadTestRecords.GetUpperBound(0) Then
-                        Draw_NewSingleArrayGraph(g, LoadTestRecords(MyIndex).PY.P, LoadTestRecords(MyIndex).PY.y, 1.0#, P, DrawResultsSettings(36), P.ScaleX, MyXo, Xo, MyYo, False, "", 0, Brushes.LightBlue, False, P, 2, MyFont)
+                    If MyIndex >= 0 And MyIndex <= MOD_LoadTest.LoadTestRecords.GetUpperBound(0) Then
+                        Draw_NewSingleArrayGraph(g, MOD_LoadTest.LoadTestRecords(MyIndex).PY.P, MOD_LoadTest.LoadTestRecords(MyIndex).PY.y, 1.0#, P, DrawResultsSettings(36), P.ScaleX, MyXo, Xo, MyYo, False, "", 0, Brushes.LightBlue, False, P, 2, MyFont)
                     End If
                 End If
             End If
@@ -334,7 +334,7 @@ L0:
 
             If DS.Stages(MyN).LoadTestIndex >= 0 Then
                 Dim R As Double
-                R = Array_FindMax(LoadTestRecords(DS.Stages(MyN).LoadTestIndex).PY.P)
+                R = Array_FindMax(MOD_LoadTest.LoadTestRecords(DS.Stages(MyN).LoadTestIndex).PY.P)
                 myXMAX = System.Math.Max(myXMAX, R)
             End If
 
@@ -439,11 +439,11 @@ L0:
             DrawYAxis(g, MyXo, MyYo, P, MyFontTitle, MyFont, 2)
 
 
-            If IsNothing(LoadTestRecords) = False Then
+            If IsNothing(MOD_LoadTest.LoadTestRecords) = False Then
                 Dim MyIndex As Integer = DS.Stages(MyN).LoadTestIndex
 
-                If MyIndex >= 0 And MyIndex <= LoadTestRecords.GetUpperBound(0) Then
-                    Draw_NewSingleArrayGraph(g, LoadTestRecords(MyIndex).PY.P, LoadTestRecords(MyIndex).PY.y, 1.0#, P, DrawResultsSettings(36), P.ScaleX, MyXo, Xo, MyYo, False, "", 0, Brushes.LightBlue, False, P, 2, MyFont)
+                If MyIndex >= 0 And MyIndex <= MOD_LoadTest.LoadTestRecords.GetUpperBound(0) Then
+                    Draw_NewSingleArrayGraph(g, MOD_LoadTest.LoadTestRecords(MyIndex).PY.P, MOD_LoadTest.LoadTestRecords(MyIndex).PY.y, 1.0#, P, DrawResultsSettings(36), P.ScaleX, MyXo, Xo, MyYo, False, "", 0, Brushes.LightBlue, False, P, 2, MyFont)
                 End If
             End If
             Dim I As Integer

@@ -185,16 +185,16 @@ Partial Module MOD_Helical
                 If MyFins.Count > 0 Then
                     Dim DY As Double = GetLength()
 
-                    For Each PF As PileFinArrangement In MyFins
+                    For Each PF As MOD_PileFins.PileFinArrangement In MyFins
                         ' A fin arrangement whose CONFIG_TAG matches no entry in
                         ' Project3D.PileFinConfigs gives Ind < 0 and is not drawn.
-                        Dim Ind As Integer = PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, PF.CONFIG_TAG)
+                        Dim Ind As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, PF.CONFIG_TAG)
                         If Ind >= 0 Then
                             '---------------------------------FIN0 ----------------
                             Dim LS As Double = PF.GetLstart(DY, 0)
                             ' A negative start position means this arrangement is not drawn.
                             If LS >= 0 Then
-                                Dim PFconfig = Project3D.PileFinConfigs(Ind)
+                                Dim PFconfig = MOD_3D_Project.Project3D.PileFinConfigs(Ind)
                                 Dim FinPen As Pen = New Pen(MyPen.Color)
                                 FinPen.Width = 1
 

@@ -268,7 +268,7 @@ Partial Module MOD_Helical
                     Dim MyColor As System.Drawing.Color
                     ' Each segment takes the colour and ratio of its lower end point i, so the
                     ' ratio at point 0 is never coloured or counted toward the maximum.
-                    MyColor = interpolatedColor(RES.StressPoints(MyN).PYpileRES(i).StressCheckP)
+                    MyColor = ModMain.interpolatedColor(RES.StressPoints(MyN).PYpileRES(i).StressCheckP)
                     If RES.StressPoints(MyN).PYpileRES(i).StressCheckP > MaxRAT Then
                         MaxRAT = RES.StressPoints(MyN).PYpileRES(i).StressCheckP
                         WhichMaxRAT = i
@@ -360,7 +360,7 @@ Partial Module MOD_Helical
             ' 20 px gives 30, and the length dimensions then sit 80 px from the axis.
             D_PZ = Math.Max(2, D_PZ * MyI.ConvDX * MyScaleX) + 10
 
-            If Lfree > 0 Then DrawDimension(g, MyI2, MyI3, MyI4, MyI5, 10, D_PZ + 50, Math.Round(Lfree, 2) & " " & GeneralInfo.UnitL, Black, MyFont)
+            If Lfree > 0 Then DrawDimension(g, MyI2, MyI3, MyI4, MyI5, 10, D_PZ + 50, Math.Round(Lfree, 2) & " " & MOD_3D_Project.GeneralInfo.UnitL, Black, MyFont)
             If Lfix > 0 Then
                 Dim resetlenght As Boolean
                 Dim shaftGrout_X As Integer
@@ -385,16 +385,16 @@ Partial Module MOD_Helical
                 End If
 
                 If resetlenght = False Then
-                    DrawDimension(g, MyI4, MyI5, MyI6, MyI7, 10, D_PZ + 50, Math.Round(Lfix, 2) & " " & GeneralInfo.UnitL, Black, MyFont)
+                    DrawDimension(g, MyI4, MyI5, MyI6, MyI7, 10, D_PZ + 50, Math.Round(Lfix, 2) & " " & MOD_3D_Project.GeneralInfo.UnitL, Black, MyFont)
                 Else
 
                     Dim MylFillOverdrill As Double = Lfix - ShaftGrout_Offset
-                    DrawDimension(g, MyI4, MyI5, shaftGrout_X, shaftGrout_Z, 10, D_PZ + 50, Math.Round(MylFillOverdrill, 2) & " " & GeneralInfo.UnitL, Black, MyFont)
+                    DrawDimension(g, MyI4, MyI5, shaftGrout_X, shaftGrout_Z, 10, D_PZ + 50, Math.Round(MylFillOverdrill, 2) & " " & MOD_3D_Project.GeneralInfo.UnitL, Black, MyFont)
 
                     ' With a zero offset the split point equals the fixed end, so only the first
                     ' label is drawn.
                     If ShaftGrout_Offset > 0 Then
-                        DrawDimension(g, shaftGrout_X, shaftGrout_Z, MyI6, MyI7, 10, D_PZ + 50, Math.Round(ShaftGrout_Offset, 2) & " " & GeneralInfo.UnitL, Black, MyFont)
+                        DrawDimension(g, shaftGrout_X, shaftGrout_Z, MyI6, MyI7, 10, D_PZ + 50, Math.Round(ShaftGrout_Offset, 2) & " " & MOD_3D_Project.GeneralInfo.UnitL, Black, MyFont)
                     End If
 
 
@@ -472,7 +472,7 @@ Partial Module MOD_Helical
 
             ' Length dimensions sit 50 px further out than the plate spacing dimensions, which use
             ' D_PZ alone, so the two rows stay apart.
-            If Lfree > 0 Then DrawDimension(g, MyI2, MyI3, MyI4, MyI5, 10, D_PZ + 50, Math.Round(Lfree, 2) & " " & GeneralInfo.UnitL, Black, MyFont)
+            If Lfree > 0 Then DrawDimension(g, MyI2, MyI3, MyI4, MyI5, 10, D_PZ + 50, Math.Round(Lfree, 2) & " " & MOD_3D_Project.GeneralInfo.UnitL, Black, MyFont)
             If Lfix > 0 Then
                 Dim resetlenght As Boolean
                 Dim shaftGrout_X As Integer
@@ -497,16 +497,16 @@ Partial Module MOD_Helical
                 End If
 
                 If resetlenght = False Then
-                    DrawDimension(g, MyI4, MyI5, MyI6, MyI7, 10, D_PZ + 50, Math.Round(Lfix, 2) & " " & GeneralInfo.UnitL, Black, MyFont)
+                    DrawDimension(g, MyI4, MyI5, MyI6, MyI7, 10, D_PZ + 50, Math.Round(Lfix, 2) & " " & MOD_3D_Project.GeneralInfo.UnitL, Black, MyFont)
                 Else
 
                     Dim MylFillOverdrill As Double = Lfix - ShaftGrout_Offset
-                    DrawDimension(g, MyI4, MyI5, shaftGrout_X, shaftGrout_Z, 10, D_PZ + 50, Math.Round(MylFillOverdrill, 2) & " " & GeneralInfo.UnitL, Black, MyFont)
+                    DrawDimension(g, MyI4, MyI5, shaftGrout_X, shaftGrout_Z, 10, D_PZ + 50, Math.Round(MylFillOverdrill, 2) & " " & MOD_3D_Project.GeneralInfo.UnitL, Black, MyFont)
 
                     ' With a zero offset the split point equals the fixed end, so only the first
                     ' label is drawn.
                     If ShaftGrout_Offset > 0 Then
-                        DrawDimension(g, shaftGrout_X, shaftGrout_Z, MyI6, MyI7, 10, D_PZ + 50, Math.Round(ShaftGrout_Offset, 2) & " " & GeneralInfo.UnitL, Black, MyFont)
+                        DrawDimension(g, shaftGrout_X, shaftGrout_Z, MyI6, MyI7, 10, D_PZ + 50, Math.Round(ShaftGrout_Offset, 2) & " " & MOD_3D_Project.GeneralInfo.UnitL, Black, MyFont)
                     End If
 
 
@@ -535,7 +535,7 @@ Partial Module MOD_Helical
                 ' (0,-6.5) give 1.5.
                 Dim DIST As Double = Math.Sqrt((MyPlates(i).X - MyPlates(i - 1).X) ^ 2 + (MyPlates(i).Z - MyPlates(i - 1).Z) ^ 2)
                 'distance between center of helix points
-                DrawDimension(g, TMP2_X, TMP2_Z, TMP1_X, TMP1_Z, 10, D_PZ, Math.Round(DIST, 2) & " " & GeneralInfo.UnitL, Black, MyFont)
+                DrawDimension(g, TMP2_X, TMP2_Z, TMP1_X, TMP1_Z, 10, D_PZ, Math.Round(DIST, 2) & " " & MOD_3D_Project.GeneralInfo.UnitL, Black, MyFont)
                 TMP1_X = TMP2_X
                 TMP1_Z = TMP2_Z
             Next i
@@ -547,7 +547,7 @@ Partial Module MOD_Helical
 
             ' Distance from the point of penetration to the last plate in the array.
             Dim DIST2 As Double = Math.Sqrt((MyPlates(i).X - Me.X) ^ 2 + (MyPlates(i).Z - Me.Z) ^ 2)
-            DrawDimension(g, MyI2, MyI3, TMP2_X, TMP2_Z, 10, D_PZ, Math.Round(DIST2, 2) & " " & GeneralInfo.UnitL, Black, MyFont)
+            DrawDimension(g, MyI2, MyI3, TMP2_X, TMP2_Z, 10, D_PZ, Math.Round(DIST2, 2) & " " & MOD_3D_Project.GeneralInfo.UnitL, Black, MyFont)
 
         End Sub
 
@@ -593,7 +593,7 @@ Partial Module MOD_Helical
             Dim Sepa As Double
             For i = 1 To Li.Count 'get diameter of stone column
 
-                Dcol = Math.Max(Dcol, NonHelicalSections(Li(i - 1).NonHelicalIndex).getDside()) 'in inches
+                Dcol = Math.Max(Dcol, ModMain.NonHelicalSections(Li(i - 1).NonHelicalIndex).getDside()) 'in inches
 
             Next i
 

@@ -134,7 +134,7 @@ Partial Module MOD_Helical
             SP2.DriveSequenceCode = SP1.DriveSequenceCode
             SP2.DriveSequence2Code = SP1.DriveSequence2Code
             SP2.PileTipTreatment = SP1.PileTipTreatment
-            SP2.MyFins = PileFinArrangement.CloneList(SP1.MyFins)
+            SP2.MyFins = MOD_PileFins.PileFinArrangement.CloneList(SP1.MyFins)
         End Sub
 
         Public Sub AddStage(ByVal MyN As Integer)
@@ -198,19 +198,19 @@ Partial Module MOD_Helical
             Dim k As Integer, bf As Double
             k = Me.Index
             ' If Index points past the anchor table, the last anchor is used.
-            k = Math.Min(k, HelicalAnchors.GetUpperBound(0))
+            k = Math.Min(k, ModMain.HelicalAnchors.GetUpperBound(0))
 
-            bf = HelicalAnchors(k).Return_MinFixedLength
+            bf = ModMain.HelicalAnchors(k).Return_MinFixedLength
             ' Lfix is only ever raised, to at least the anchor's minimum fixed length; it is never
             ' lowered here.
             Lfix = Math.Max(Lfix, bf)
 
-            GeneratePlatePositioned(HelicalAnchors(k), OptIncludeExternalRC)
+            GeneratePlatePositioned(ModMain.HelicalAnchors(k), OptIncludeExternalRC)
 
             ' MyPlates is rebuilt above for every type, but plate positions are only filled for
             ' helical piles. For other types MyPlates is Nothing.
             If GeneralType = 1 Then
-                GeneratePlatePositions(HelicalAnchors(k), OptIncludeExternalRC) '    3.6  1/14/2016
+                GeneratePlatePositions(ModMain.HelicalAnchors(k), OptIncludeExternalRC) '    3.6  1/14/2016
             End If
         End Sub
 
@@ -425,10 +425,10 @@ Partial Module MOD_Helical
 
             If Math.Round(Math.Cos(Me.Angle * System.Math.PI / 180.0F), 3) = 0 Then
                 PileSurfaceIntersect.X = Me.X
-                PileSurfaceIntersect.Y = Y_SurfaceGeneral(MyN, PileSurfaceIntersect.X, DS)
+                PileSurfaceIntersect.Y = ModMain.Y_SurfaceGeneral(MyN, PileSurfaceIntersect.X, DS)
             Else
                 XG = Math.Tan(Me.Angle * System.Math.PI / 180.0F)
-                Find_Line_StageIntersection(True, Me.X, Me.Z, XG, DS.Stages(MyN), PileSurfaceIntersect.X, PileSurfaceIntersect.Y)
+                ModMain.Find_Line_StageIntersection(True, Me.X, Me.Z, XG, DS.Stages(MyN), PileSurfaceIntersect.X, PileSurfaceIntersect.Y)
             End If
         End Function
 
@@ -462,23 +462,23 @@ Partial Module MOD_Helical
 
             ReDim S(9 + nT0, NT + 3)
             S(0, 0) = "Parameter" : S(0, 1) = "  " : S(0, 2) = "Stage"
-            I = 1 : S(I, 0) = "Factored" : S(I, 1) = "Load" : S(I, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
-            I = 2 : S(I, 0) = "Factored" : S(I, 1) = "Load" : S(I, 2) = "Tension (" & GeneralInfo().UnitF & ")"
+            I = 1 : S(I, 0) = "Factored" : S(I, 1) = "Load" : S(I, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
+            I = 2 : S(I, 0) = "Factored" : S(I, 1) = "Load" : S(I, 2) = "Tension (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
-            I = 3 : S(I, 0) = "Capacity" : S(I, 1) = "GEO." : S(I, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
-            I = 4 : S(I, 0) = "Capacity" : S(I, 1) = "GEO." : S(I, 2) = "Tension (" & GeneralInfo().UnitF & ")"
-            I = 5 : S(I, 0) = "Capacity" : S(I, 1) = "Struct." : S(I, 2) = "(" & GeneralInfo().UnitF & ")"
-            I = 6 : S(I, 0) = "Comp." : S(I, 1) = "Cylinder" : S(I, 2) = "(" & GeneralInfo().UnitF & ")"
-            I = 7 : S(I, 0) = "Comp." : S(I, 1) = "Plate" : S(I, 2) = "(" & GeneralInfo().UnitF & ")"
-            I = 8 : S(I, 0) = "Tension" : S(I, 1) = "Cylinder" : S(I, 2) = "(" & GeneralInfo().UnitF & ")"
-            I = 9 : S(I, 0) = "Tension" : S(I, 1) = "Plate" : S(I, 2) = "(" & GeneralInfo().UnitF & ")"
+            I = 3 : S(I, 0) = "Capacity" : S(I, 1) = "GEO." : S(I, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
+            I = 4 : S(I, 0) = "Capacity" : S(I, 1) = "GEO." : S(I, 2) = "Tension (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
+            I = 5 : S(I, 0) = "Capacity" : S(I, 1) = "Struct." : S(I, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
+            I = 6 : S(I, 0) = "Comp." : S(I, 1) = "Cylinder" : S(I, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
+            I = 7 : S(I, 0) = "Comp." : S(I, 1) = "Plate" : S(I, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
+            I = 8 : S(I, 0) = "Tension" : S(I, 1) = "Cylinder" : S(I, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
+            I = 9 : S(I, 0) = "Tension" : S(I, 1) = "Plate" : S(I, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             'this worked out best for spreadsheets
             If AddUltimateGEO_Res Then
-                I = 10 : S(I, 0) = "Settlement based" : S(I, 1) = "GEO.Ult" : S(I, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
-                I = 11 : S(I, 0) = "Settlement at" : S(I, 1) = "GEO.ult y" : S(I, 2) = "(" & GeneralInfo().UnitD & ")"
-                I = 12 : S(I, 0) = "Settlement based" : S(I, 1) = "GEO.Des" : S(I, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
-                I = 13 : S(I, 0) = "Settlement at" : S(I, 1) = "GEO.Des y" : S(I, 2) = "(" & GeneralInfo().UnitD & ")"
+                I = 10 : S(I, 0) = "Settlement based" : S(I, 1) = "GEO.Ult" : S(I, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
+                I = 11 : S(I, 0) = "Settlement at" : S(I, 1) = "GEO.ult y" : S(I, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitD & ")"
+                I = 12 : S(I, 0) = "Settlement based" : S(I, 1) = "GEO.Des" : S(I, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
+                I = 13 : S(I, 0) = "Settlement at" : S(I, 1) = "GEO.Des y" : S(I, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitD & ")"
             End If
 
             For I = 0 To NT
@@ -486,23 +486,23 @@ Partial Module MOD_Helical
                 S(0, II) = DS.Stages(I).Name
                 ' Compression is shown only when positive. Tension is shown as the size of the
                 ' negative part: for example, -25 shows as 25 and +5 shows as 0.
-                J = 1 : S(J, II) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.TotalLoadZcomp(I), 0), Project3D.GeneralInfo.RoundF)
-                J = 2 : S(J, II) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.TotalLoadZtension(I), 0)), Project3D.GeneralInfo.RoundF)
-                J = 3 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PallGEO(I), Project3D.GeneralInfo.RoundF)
-                J = 4 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PallGEOtension(I), Project3D.GeneralInfo.RoundF)
-                J = 5 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PallSTR(I), Project3D.GeneralInfo.RoundF)
-                J = 6 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.FXcylinderMethod(I), Project3D.GeneralInfo.RoundF)
-                J = 7 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.FXindividualPlate(I), Project3D.GeneralInfo.RoundF)
-                J = 8 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.FXcylinderMethod_Tension(I), Project3D.GeneralInfo.RoundF)
-                J = 9 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.FXindividualPlateTension(I), Project3D.GeneralInfo.RoundF)
+                J = 1 : S(J, II) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.TotalLoadZcomp(I), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 2 : S(J, II) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.TotalLoadZtension(I), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 3 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PallGEO(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 4 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PallGEOtension(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 5 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PallSTR(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 6 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.FXcylinderMethod(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 7 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.FXindividualPlate(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 8 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.FXcylinderMethod_Tension(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                J = 9 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.FXindividualPlateTension(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 ' Settlement cells are filled only for stages with a positive PultGEO; the others
                 ' stay Nothing.
                 If AddUltimateGEO_Res AndAlso DS.Supports(iH).MyRes.PYcriteria(I).PultGEO > 0 Then
-                    J = 10 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(I).PultGEO, Project3D.GeneralInfo.RoundF)
-                    J = 11 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(I).yUltGEO, Project3D.GeneralInfo.RoundDX)
-                    J = 12 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(I).PallGEO, Project3D.GeneralInfo.RoundF)
-                    J = 13 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(I).yALLGEO, Project3D.GeneralInfo.RoundDX)
+                    J = 10 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(I).PultGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    J = 11 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(I).yUltGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                    J = 12 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(I).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    J = 13 : S(J, II) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(I).yALLGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                 End If
             Next I
         End Sub

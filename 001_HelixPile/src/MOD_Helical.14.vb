@@ -29,60 +29,60 @@ Partial Module MOD_Helical
             iR = 1
             S(iR, 0) = "Capacity"
             S(iR, 1) = "GEO.Ult"
-            S(iR, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             iR = 2
             S(iR, 0) = "Capacity"
             S(iR, 1) = "GEO.Ult"
-            S(iR, 2) = "Tension (" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "Tension (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             iR = 3
             S(iR, 0) = "Capacity"
             S(iR, 1) = "Struct.Ult"
-            S(iR, 2) = "(" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             iR = 4
             S(iR, 0) = "Comp.Ult"
             S(iR, 1) = "Cylinder"
-            S(iR, 2) = "(" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             iR = 5
             S(iR, 0) = "Comp.Ult"
             S(iR, 1) = "Plate"
-            S(iR, 2) = "(" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
 
             iR = 6
             S(iR, 0) = "Tension.Ult"
             S(iR, 1) = "Cylinder"
-            S(iR, 2) = "(" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             iR = 7
             S(iR, 0) = "Tension.Ult"
             S(iR, 1) = "Plate"
-            S(iR, 2) = "(" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
 
             If prunP Then
                 iR = 8
                 S(iR, 0) = "Settlement based"
                 S(iR, 1) = "GEO.Ult"
-                S(iR, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
+                S(iR, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
                 iR = 9
                 S(iR, 0) = "Settlement at"
                 S(iR, 1) = "GEO.ult y"
-                S(iR, 2) = "(" & GeneralInfo().UnitD & ")"
+                S(iR, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitD & ")"
 
                 iR = 10
                 S(iR, 0) = "Settlement based"
                 S(iR, 1) = "GEO.Des"
-                S(iR, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
+                S(iR, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
                 iR = 11
                 S(iR, 0) = "Settlement at"
                 S(iR, 1) = "GEO.Des y"
-                S(iR, 2) = "(" & GeneralInfo().UnitD & ")"
+                S(iR, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitD & ")"
             End If
 
 
@@ -92,36 +92,36 @@ Partial Module MOD_Helical
                 S(0, iC) = DS.Stages(i).Name
 
                 iR = 1
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultGEO(i), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultGEO(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 2
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultGEOtension(i), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultGEOtension(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 3
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultSTR(i), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultSTR(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 4
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.FXcylinderMethod_ULT(i), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.FXcylinderMethod_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                 iR = 5
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.FXindividualPlate_ULT(i), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.FXindividualPlate_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                 iR = 6
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.FXcylinderMethod_Tension_ULT(i), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.FXcylinderMethod_Tension_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                 iR = 7
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.FXindividualPlateTension_ULT(i), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.FXindividualPlateTension_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 If prunP Then
                     If DS.Supports(iH).MyRes.PYcriteria(i).PultGEO > 0 Then
                         iR = 8
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PultGEO, Project3D.GeneralInfo.RoundF)
+                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PultGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                         iR = 9
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yUltGEO, Project3D.GeneralInfo.RoundDX)
+                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yUltGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
 
                         iR = 10
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PallGEO, Project3D.GeneralInfo.RoundF)
+                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                         iR = 11
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yALLGEO, Project3D.GeneralInfo.RoundDX)
+                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yALLGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                     End If
                 End If
 
@@ -148,39 +148,39 @@ Partial Module MOD_Helical
             iR = 1
             S(iR, 0) = "Capacity"
             S(iR, 1) = "GEO.Ult"
-            S(iR, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             iR = 2
             S(iR, 0) = "Capacity"
             S(iR, 1) = "GEO.Ult"
-            S(iR, 2) = "Tension (" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "Tension (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             iR = 3
             S(iR, 0) = "Capacity"
             S(iR, 1) = "Struct.Ult"
-            S(iR, 2) = "(" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
 
             If prunP Then
                 iR = 4
                 S(iR, 0) = "Settlement based"
                 S(iR, 1) = "GEO.Ult"
-                S(iR, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
+                S(iR, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
                 iR = 5
                 S(iR, 0) = "Settlement at"
                 S(iR, 1) = "GEO.ult y"
-                S(iR, 2) = "(" & GeneralInfo().UnitD & ")"
+                S(iR, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitD & ")"
 
                 iR = 6
                 S(iR, 0) = "Settlement based"
                 S(iR, 1) = "GEO.Des"
-                S(iR, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
+                S(iR, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
                 iR = 7
                 S(iR, 0) = "Settlement at"
                 S(iR, 1) = "GEO.Des y"
-                S(iR, 2) = "(" & GeneralInfo().UnitD & ")"
+                S(iR, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitD & ")"
             End If
 
 
@@ -190,27 +190,27 @@ Partial Module MOD_Helical
                 S(0, iC) = DS.Stages(i).Name
 
                 iR = 1
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultGEO(i), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultGEO(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 2
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultGEOtension(i), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultGEOtension(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 3
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultSTR(i), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PultSTR(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 If prunP Then
                     If DS.Supports(iH).MyRes.PYcriteria(i).PultGEO > 0 Then
                         iR = 4
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PultGEO, Project3D.GeneralInfo.RoundF)
+                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PultGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                         iR = 5
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yUltGEO, Project3D.GeneralInfo.RoundDX)
+                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yUltGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
 
                         iR = 6
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PallGEO, Project3D.GeneralInfo.RoundF)
+                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                         iR = 7
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yALLGEO, Project3D.GeneralInfo.RoundDX)
+                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yALLGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                     End If
                 End If
 
@@ -251,48 +251,48 @@ Partial Module MOD_Helical
             iR = 1
             S(iR, 0) = "Factored"
             S(iR, 1) = "Load"
-            S(iR, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             iR = 2
             S(iR, 0) = "Factored"
             S(iR, 1) = "Load"
-            S(iR, 2) = "Tension (" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "Tension (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             iR = 3
             S(iR, 0) = "Capacity"
             S(iR, 1) = "GEO."
-            S(iR, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             iR = 4
             S(iR, 0) = "Capacity"
             S(iR, 1) = "GEO."
-            S(iR, 2) = "Tension (" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "Tension (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             iR = 5
             S(iR, 0) = "Capacity"
             S(iR, 1) = "Struct."
-            S(iR, 2) = "(" & GeneralInfo().UnitF & ")"
+            S(iR, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             If prunP Then
                 iR = 6
                 S(iR, 0) = "Settlement based"
                 S(iR, 1) = "GEO.Ult"
-                S(iR, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
+                S(iR, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
                 iR = 7
                 S(iR, 0) = "Settlement at"
                 S(iR, 1) = "GEO.ult y"
-                S(iR, 2) = "(" & GeneralInfo().UnitD & ")"
+                S(iR, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitD & ")"
 
                 iR = 8
                 S(iR, 0) = "Settlement based"
                 S(iR, 1) = "GEO.Des"
-                S(iR, 2) = "Comp. (" & GeneralInfo().UnitF & ")"
+                S(iR, 2) = "Comp. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
                 iR = 9
                 S(iR, 0) = "Settlement at"
                 S(iR, 1) = "GEO.Des y"
-                S(iR, 2) = "(" & GeneralInfo().UnitD & ")"
+                S(iR, 2) = "(" & MOD_3D_Project.GeneralInfo().UnitD & ")"
             End If
 
 
@@ -304,37 +304,37 @@ Partial Module MOD_Helical
                 iR = 1
                 ' Compression is clipped at zero. Tension is shown as a positive magnitude: a
                 ' total of -25 shows as 25, and +10 shows as 0.
-                S(iR, iC) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.TotalLoadZcomp(i), 0), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.TotalLoadZcomp(i), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 2
-                S(iR, iC) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.TotalLoadZtension(i), 0)), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.TotalLoadZtension(i), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 3
                 ' Assigning the rounded Double to a String cell is an implicit conversion under
                 ' Option Strict Off, so the text follows the current culture's number format.
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEO(i), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEO(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 4
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEOtension(i), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEOtension(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 iR = 5
-                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallSTR(i), Project3D.GeneralInfo.RoundF)
+                S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallSTR(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 If prunP Then
                     ' Settlement cells are filled only where this stage's PultGEO > 0. Other
                     ' stages leave those cells as Nothing.
                     If DS.Supports(iH).MyRes.PYcriteria(i).PultGEO > 0 Then
                         iR = 6
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PultGEO, Project3D.GeneralInfo.RoundF)
+                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PultGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                         iR = 7
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yUltGEO, Project3D.GeneralInfo.RoundDX)
+                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yUltGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
 
                         iR = 8
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PallGEO, Project3D.GeneralInfo.RoundF)
+                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                         iR = 9
-                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yALLGEO, Project3D.GeneralInfo.RoundDX)
+                        S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i).yALLGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                     End If
                 End If
 
@@ -358,27 +358,27 @@ Partial Module MOD_Helical
             'data
             iR = 1
             S(iR, 0) = "Factored load"
-            S(iR, 1) = "Compress. (" & GeneralInfo().UnitF & ")"
+            S(iR, 1) = "Compress. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
             S(iR, 2) = "Stage " & DS.Supports(iH).MyRes.iSTmaxGEOcomp
 
             iR = 2
             S(iR, 0) = "Factored load"
-            S(iR, 1) = "Tension (" & GeneralInfo().UnitF & ")"
+            S(iR, 1) = "Tension (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
             S(iR, 2) = "Stage " & DS.Supports(iH).MyRes.iSTmaxGEOtension
 
             iR = 3
             S(iR, 0) = "CAP. compression"
-            S(iR, 1) = "GEO. (" & GeneralInfo().UnitF & ")"
+            S(iR, 1) = "GEO. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
             S(iR, 2) = "Stage " & DS.Supports(iH).MyRes.iSTmaxGEOcomp
 
             iR = 4
             S(iR, 0) = "CAP. tension"
-            S(iR, 1) = "GEO. (" & GeneralInfo().UnitF & ")"
+            S(iR, 1) = "GEO. (" & MOD_3D_Project.GeneralInfo().UnitF & ")"
             S(iR, 2) = "Stage " & DS.Supports(iH).MyRes.iSTmaxGEOtension
 
             iR = 5
             S(iR, 0) = "Structural cap."
-            S(iR, 1) = "(" & GeneralInfo().UnitF & ")"
+            S(iR, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
             S(iR, 2) = "Stage " & DS.Supports(iH).MyRes.iSTmaxCHK
 
 
@@ -410,28 +410,28 @@ Partial Module MOD_Helical
             S(0, iC) = DS.Stages(i).Name
 
             iR = 1
-            S(iR, iC) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.TotalLoadZcomp(i_C), 0), Project3D.GeneralInfo.RoundF)
+            S(iR, iC) = Math.Round(Math.Max(DS.Supports(iH).MyLoads.TotalLoadZcomp(i_C), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
             iR = 2
-            S(iR, iC) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.TotalLoadZtension(it), 0)), Project3D.GeneralInfo.RoundF)
+            S(iR, iC) = Math.Round(Math.Abs(Math.Min(DS.Supports(iH).MyLoads.TotalLoadZtension(it), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
             iR = 3
-            S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEO(i_C), Project3D.GeneralInfo.RoundF)
+            S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEO(i_C), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
             If DS.Supports(iH).MyRes.PYcriteria IsNot Nothing And DS.Stages(i_C).HelicalSettings.DefineCapFromSettlement Then
                 ' The settlement-based capacity replaces the geotechnical one only when it is
                 ' positive and smaller. The row label changes to match it.
                 If DS.Supports(iH).MyRes.PYcriteria(i_C).PallGEO > 0 And DS.Supports(iH).MyRes.PYcriteria(i_C).PallGEO < DS.Supports(iH).MyRes.PallGEO(i_C) Then
                     S(3, 0) = "CAP. Comp. PY"
-                    S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i_C).PallGEO, Project3D.GeneralInfo.RoundF)
+                    S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PYcriteria(i_C).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                 End If
             End If
 
 
             iR = 4
-            S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEOtension(it), Project3D.GeneralInfo.RoundF)
+            S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallGEOtension(it), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
             iR = 5
-            S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallSTR(i), Project3D.GeneralInfo.RoundF)
+            S(iR, iC) = Math.Round(DS.Supports(iH).MyRes.PallSTR(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
             iR = iR + 1
             ' The ratios are rounded to 3 decimals, not to RoundF.
@@ -477,13 +477,13 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
 
             '1
             S(1, 0) = "Area"
-            S(1, 1) = "(" & GeneralInfo().UnitL & "2)"
+            S(1, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitL & "2)"
             '2
             S(2, 0) = "X"
-            S(2, 1) = "(" & GeneralInfo().UnitL & ")"
+            S(2, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitL & ")"
             '3
             S(3, 0) = "El."
-            S(3, 1) = "(" & GeneralInfo().UnitL & ")"
+            S(3, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitL & ")"
             '4
             S(4, 0) = "Nspt"
             S(4, 1) = "/ft"
@@ -492,22 +492,22 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
             S(5, 1) = "(deg)"
             '6
             S(6, 0) = "c' or Su"
-            S(6, 1) = "(" & GeneralInfo().UnitC & ")"
+            S(6, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitC & ")"
             '7
             S(7, 0) = "Nq"
             S(7, 1) = " "
 
             '8
             S(8, 0) = GREEK_Sigma & "'v"
-            S(8, 1) = "(" & GeneralInfo().UnitS & ")"
+            S(8, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitS & ")"
 
             '9
             S(9, 0) = "Qult"
-            S(9, 1) = "(" & GeneralInfo().UnitF & ")"
+            S(9, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
             '10
             S(10, 0) = "QultTension"
-            S(10, 1) = "(" & GeneralInfo().UnitF & ")"
+            S(10, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitF & ")"
 
 
             For i = n To 0 Step -1
@@ -536,10 +536,10 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
                 '8
                 S(8, iR) = Math.Round(RES.MyPlates(i).V_SVE(MyN), 3)
                 '9
-                S(9, iR) = Math.Round(RES.MyPlates(i).CAPGEOULT(MyN), Project3D.GeneralInfo.RoundF)
+                S(9, iR) = Math.Round(RES.MyPlates(i).CAPGEOULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 '10
-                S(10, iR) = Math.Round(RES.MyPlates(i).CAPGEOULT_TENS(MyN), Project3D.GeneralInfo.RoundF)
+                S(10, iR) = Math.Round(RES.MyPlates(i).CAPGEOULT_TENS(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
             Next
             If DS.Stages(MyN).HelicalSettings.IncludeTipResistance Then
                 iR = itip
@@ -566,10 +566,10 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
                 '8
                 S(8, iR) = Math.Round(RES.MyTipPlate.V_SVE(MyN), 3)
                 '9
-                S(9, iR) = Math.Round(RES.MyTipPlate.CAPGEOULT(MyN), Project3D.GeneralInfo.RoundF)
+                S(9, iR) = Math.Round(RES.MyTipPlate.CAPGEOULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 '10
-                S(10, iR) = Math.Round(RES.MyTipPlate.CAPGEOULT_TENS(MyN), Project3D.GeneralInfo.RoundF)
+                S(10, iR) = Math.Round(RES.MyTipPlate.CAPGEOULT_TENS(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
             End If
         End Sub
@@ -581,7 +581,7 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
         Public Sub SetProjectInfoForPile(ByRef MyI As ProjectInformation, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
             Dim w As Double
             w = 10
-            If GeneralInfo().UnitSystem > 1 Then
+            If MOD_3D_Project.GeneralInfo().UnitSystem > 1 Then
                 w = 3
             End If
             Dim plateD As Double
@@ -597,7 +597,7 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
             MyI.Left = Math.Min(Me.X - w, Me.X - (Me.Lfree + Me.Lfix) * Cos(Me.Angle * PI / 180) - w)
             MyI.Right = Math.Max(Me.X + w, Me.X - (Me.Lfree + Me.Lfix) * Cos(Me.Angle * PI / 180) + w)
 
-            Call DetermineLoadDrawingScaleForQuickSketch(MyN, DS, w, True, False)
+            Call ModMain.DetermineLoadDrawingScaleForQuickSketch(MyN, DS, w, True, False)
 
         End Sub
 
@@ -629,10 +629,10 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
 
 11:         Call DS.GenerateSurfaceArray(MyN, SurfX, SURFY)
             '5.2
-23:         myreturn = Find_Line_SurfaceIntersection(Me.X, Me.Z, Tan((Me.Angle + 180) * PI / 180), Xi, Zi, SurfX, SURFY, True)
+23:         myreturn = ModMain.Find_Line_SurfaceIntersection(Me.X, Me.Z, Tan((Me.Angle + 180) * PI / 180), Xi, Zi, SurfX, SURFY, True)
 
 24:         If myreturn = False Then
-25:             myreturn = Find_Line_SurfaceIntersection(Me.X, Me.Z, Tan((Me.Angle + 180) * PI / 180), Xi, Zi, SurfX, SURFY, False)
+25:             myreturn = ModMain.Find_Line_SurfaceIntersection(Me.X, Me.Z, Tan((Me.Angle + 180) * PI / 180), Xi, Zi, SurfX, SURFY, False)
 26:         End If
             '5.2
             Xi = Math.Round(Xi, 8)

@@ -40,7 +40,7 @@ Partial Module MOD_Helical
                             StressCheck = MySP.StressCheckMaxGEOGlobal
                     End Select
             End Select
-            SupportStressColor = interpolatedColor(StressCheck)
+            SupportStressColor = ModMain.interpolatedColor(StressCheck)
         Catch ex As Exception
         End Try
     End Function
@@ -238,8 +238,8 @@ Partial Module MOD_Helical
         ' UnitConvert(MyU - 1). Only new entries are converted, so existing ones are not converted
         ' twice.
         If MyU <> 1 Then
-            Dim MyUnitConv As UnitConversion
-            MyUnitConv = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyU - 1))
+            Dim MyUnitConv As ModMain.UnitConversion
+            MyUnitConv = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyU - 1))
             For I = IniB To B
                 H(I).ModifyUnits(MyUnitConv, True)
 
@@ -252,7 +252,7 @@ Partial Module MOD_Helical
     ''' </summary>
     Public Sub SetOnlyRamjack(ByRef H() As Helical_Anchor)
         Dim MyU As Integer
-        MyU = GeneralInfo.UnitSystem
+        MyU = MOD_3D_Project.GeneralInfo.UnitSystem
         H = Nothing
         ImportRamJack_HelicalAnchors(H, MyU)
     End Sub

@@ -117,26 +117,26 @@ Partial Module MOD_Helical
         End Function
 
         Public Function FromString(ByRef e1 As String, ByRef nST As Integer, ByRef D As String, ByRef MyVER As Double)
-            Dh = GetTextToCharNew(e1, nST, D)
-            S = GetTextToCharNew(e1, nST, D)
-            Th = GetTextToCharNew(e1, nST, D)
-            Qs = GetTextToCharNew(e1, nST, D)
+            Dh = ModMain.GetTextToCharNew(e1, nST, D)
+            S = ModMain.GetTextToCharNew(e1, nST, D)
+            Th = ModMain.GetTextToCharNew(e1, nST, D)
+            Qs = ModMain.GetTextToCharNew(e1, nST, D)
 
-            QsAll = GetTextToCharNew(e1, nST, D)
-            AhelixEffective = GetTextToCharNew(e1, nST, D)
+            QsAll = ModMain.GetTextToCharNew(e1, nST, D)
+            AhelixEffective = ModMain.GetTextToCharNew(e1, nST, D)
             ' The text form carries no Shape, H, B or Bext, so every plate loaded from text comes
             ' back circular with those three fields left as they were.
             Me.Shape = SHAPE_CIRCULAR
             If MyVER >= 8.18 Then
 
-                Me.IsConcrete = GetTextToCharNew(e1, nST, D)
+                Me.IsConcrete = ModMain.GetTextToCharNew(e1, nST, D)
 
             Else
                 Me.IsConcrete = False
 
             End If
 
-            Pitch = GetTextToCharNew(e1, nST, ControlChars.NewLine)
+            Pitch = ModMain.GetTextToCharNew(e1, nST, ControlChars.NewLine)
         End Function
 
         Public Sub WriteToXML(ByRef x As XmlWriter, ByRef ID As String)
@@ -444,7 +444,7 @@ Partial Module MOD_Helical
 
     Public Sub SetOnlyMagnum(ByRef H() As Helical_Anchor)
         Dim ut As Integer
-        ut = GeneralInfo.UnitSystem
+        ut = MOD_3D_Project.GeneralInfo.UnitSystem
         ' The caller's array is discarded, so Import_Magnum receives Nothing.
         H = Nothing
         Import_Magnum(H, ut)
@@ -453,7 +453,7 @@ Partial Module MOD_Helical
     Public Sub CheckAllHelicalPileIndexes(ByRef DS() As MOD_DesignSection.DesignSection)
         Dim i As Integer
         Dim j As Integer
-        Dim myH As Integer = HelicalAnchors.GetUpperBound(0)
+        Dim myH As Integer = ModMain.HelicalAnchors.GetUpperBound(0)
 
         Dim myUB As Integer = DS.GetUpperBound(0)
 

@@ -84,8 +84,8 @@ Partial Module MOD_Helical
                     Dim MyStr As String
 
                     If OptShowInTension = False Then
-                        MyStr = "q= " & Math.Round(q, 2) & GeneralInfo.UnitS & ", Nq= " & Math.Round(nQ(MyN), 2) & ", " +
-                      "F= " & Math.Round(CAPGEO(MyN), Project3D.GeneralInfo.RoundF) & GeneralInfo.UnitF
+                        MyStr = "q= " & Math.Round(q, 2) & MOD_3D_Project.GeneralInfo.UnitS & ", Nq= " & Math.Round(nQ(MyN), 2) & ", " +
+                      "F= " & Math.Round(CAPGEO(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
 
 
                         'Tip Stress
@@ -95,8 +95,8 @@ Partial Module MOD_Helical
                             YY = YY + 5 + M
 
                             ' The bottom label replaces the side label and leaves out Nq.
-                            MyStr = "qTip= " & Math.Round(q, 2) & GeneralInfo.UnitS & ", " +
-                          "Ftip= " & Math.Round(CAPGEO(MyN), Project3D.GeneralInfo.RoundF) & GeneralInfo.UnitF
+                            MyStr = "qTip= " & Math.Round(q, 2) & MOD_3D_Project.GeneralInfo.UnitS & ", " +
+                          "Ftip= " & Math.Round(CAPGEO(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
 
                             g.DrawString(MyStr, MyFont, Brushes.Black, ZZ, YY)
                         Else
@@ -104,8 +104,8 @@ Partial Module MOD_Helical
                         End If
 
                     Else
-                        MyStr = "q= " & Math.Round(q, 2) & GeneralInfo.UnitS & ", " +
-                          "F= " & Math.Round(CAPGEO_TENS(MyN), Project3D.GeneralInfo.RoundF) & GeneralInfo.UnitF
+                        MyStr = "q= " & Math.Round(q, 2) & MOD_3D_Project.GeneralInfo.UnitS & ", " +
+                          "F= " & Math.Round(CAPGEO_TENS(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
                         g.DrawString(MyStr, MyFont, Brushes.Black, x2, y2)
 
                     End If
@@ -151,7 +151,7 @@ Partial Module MOD_Helical
                     g.DrawLine(MyPen, x1, y1, x2, y2)
                     Dim MyStr As String
 
-                    MyStr = "F= " & Math.Round(q, Project3D.GeneralInfo.RoundF) & GeneralInfo.UnitF
+                    MyStr = "F= " & Math.Round(q, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
                     g.DrawString(MyStr, MyFont, Brushes.Red, ZZ + Dx1, YY + Dy1)
 
             End Select
@@ -345,7 +345,7 @@ L0:
             H2.HelicalPlateConfigs.Clear()
             If H1.HelicalPlateConfigs.Count > 0 Then
                 For k = 0 To H1.HelicalPlateConfigs.Count - 1
-                    Dim HP As New HelicalPlateConfiguration(GeneralInfo.UnitSystem)
+                    Dim HP As New HelicalPlateConfiguration(MOD_3D_Project.GeneralInfo.UnitSystem)
                     H1.HelicalPlateConfigs(k).CopyTo(HP)
                     H2.HelicalPlateConfigs.Add(HP)
                 Next
@@ -487,7 +487,7 @@ L0:
 
             If HelicalPlateConfigs.Count > 0 Then
                 For k As Integer = 0 To HelicalPlateConfigs.Count - 1
-                    HelicalPlateConfigs(k).ModifyUnits(U, DoRound, Project3D.GeneralInfo.UnitSystem)
+                    HelicalPlateConfigs(k).ModifyUnits(U, DoRound, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Next
             End If
             If MyFin IsNot Nothing Then

@@ -13,7 +13,7 @@ Partial Module MOD_Helical
         Public Sub WriteToXML(ByRef x As Xml.XmlWriter, ByRef ID As String)
             x.WriteStartElement("HelicalSection")
             x.WriteAttributeString("ID", ID)
-            x.WriteElementString("UnitSystem", Project3D.GeneralInfo.UnitSystem)
+            x.WriteElementString("UnitSystem", MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
             x.WriteElementString("Name", Name)
             x.WriteElementString("MAN", MAN)
             x.WriteElementString("TEL", TEL)
@@ -238,9 +238,9 @@ Partial Module MOD_Helical
                 End Select
             Next
             ' A missing or zero Fc is taken as Fy/20, e.g. Fy = 350 gives 17.5.
-            If Fc = 0 Then Fc = Math.Round(Fy / 20, Project3D.GeneralInfo.RoundF)
+            If Fc = 0 Then Fc = Math.Round(Fy / 20, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
             ' A missing or zero Ec is taken as E/8, e.g. E = 200000 gives 25000.
-            If Ec = 0 Then Ec = Math.Round(E / 8, Project3D.GeneralInfo.RoundF)
+            If Ec = 0 Then Ec = Math.Round(E / 8, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
             ' ----- If a perimeter value has not been entered at this point we first check the choice of round/square
             '       if different from zero, then we need to read out the dimension in the proper way
@@ -303,13 +303,13 @@ Partial Module MOD_Helical
             If UseDifferentPlates = False Then
                 ' Equal plates give Nhelix, "x", the rounded diameter of plate 0, then
                 ' GeneralInfo.UnitD.
-                Return Nhelix & "x" & Math.Round(MyPlates(0).Dh, Project3D.GeneralInfo.RoundDX) & GeneralInfo.UnitD
+                Return Nhelix & "x" & Math.Round(MyPlates(0).Dh, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & MOD_3D_Project.GeneralInfo.UnitD
 
             Else
                 For i = 0 To MyPlates.GetUpperBound(0)  'For each plate, since each plate has a different diameter (usually)
                     ' Each diameter is followed by "S". Diameters 400 and 300 give "400S300S". The
                     ' accumulator starts empty.
-                    Return_HelixStringSummary = Return_HelixStringSummary & Math.Round(MyPlates(i).Dh, Project3D.GeneralInfo.RoundDX) & "S"
+                    Return_HelixStringSummary = Return_HelixStringSummary & Math.Round(MyPlates(i).Dh, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & "S"
                 Next
             End If
 e0:

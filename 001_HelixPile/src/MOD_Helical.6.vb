@@ -37,11 +37,11 @@ Partial Module MOD_Helical
             On Error GoTo err_
             Select Case SectionType
                 Case 0
-                    MyStr = "PP" & Round(Dp, Project3D.GeneralInfo.RoundDX) & "x" & Round(Tp, Project3D.GeneralInfo.RoundDX)
+                    MyStr = "PP" & Round(Dp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & "x" & Round(Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                 Case 1
-                    MyStr = "SS" & Round(Dp, Project3D.GeneralInfo.RoundDX)
+                    MyStr = "SS" & Round(Dp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                 Case 2
-                    MyStr = "HS" & Round(Dp, Project3D.GeneralInfo.RoundDX) & "x" & Round(Tp, Project3D.GeneralInfo.RoundDX)
+                    MyStr = "HS" & Round(Dp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & "x" & Round(Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
 
             End Select
             MyStr = MyStr & " " & Return_HelixStringSummary()
@@ -90,9 +90,9 @@ err_:
             Dim myNode As System.Xml.XmlNode
             Dim MyStr As String
             OpenFromXML = False
-            IsCalculated = False
+            ModMain.IsCalculated = False
             MyStr = "/HelicalSection"
-            nodelist = ReturnXmlNodeList(WorkingDir, MyStr)
+            nodelist = MOD_DesignSection.ReturnXmlNodeList(WorkingDir, MyStr)
             '---start a check to see if numeric nodes match
             For Each myNode In nodelist
                 ' With several HelicalSection nodes each is read in turn, so later nodes overwrite
@@ -104,14 +104,14 @@ err_:
             Next myNode
 
             'resolve unit system
-            If CompatibilityMode <> GeneralInfo.UnitSystem Then
+            If CompatibilityMode <> MOD_3D_Project.GeneralInfo.UnitSystem Then
                 ' Conversion runs once, after all nodes are read, from the unit system held in
                 ' CompatibilityMode to the current one.
-                Dim MyUnitConversion As UnitConversion
+                Dim MyUnitConversion As ModMain.UnitConversion
                 Dim b As Boolean
                 ' Unit system codes are 1-based here, since both are shifted down by one to index
                 ' UnitConvert.
-                MyUnitConversion = DetermineUnitConvertor(UnitConvert(CompatibilityMode - 1), UnitConvert(GeneralInfo.UnitSystem - 1))
+                MyUnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(CompatibilityMode - 1), UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1))
                 b = True
                 ModifyUnits(MyUnitConversion, b)
             End If
@@ -135,35 +135,35 @@ err1:
                 Case 0
                     ' Pipe, e.g. Dp=4, Tp=0.25: A=2.945, I=5.200, r=1.329, Sxx=2.600, Zxx=3.521.
                     myArea = PI / 4 * (Dp ^ 2 - (Dp - 2 * Tp) ^ 2)
-                    A = Round(myArea, Project3D.GeneralInfo.RoundA)
+                    A = Round(myArea, MOD_3D_Project.Project3D.GeneralInfo.RoundA)
                     myArea = PI * (Dp ^ 4 - (Dp - 2 * Tp) ^ 4) / 64
 
-                    I = Round(myArea, Project3D.GeneralInfo.RoundIX)
-                    myArea = Round(Math.Sqrt(I / A), Project3D.GeneralInfo.RoundDX)
+                    I = Round(myArea, MOD_3D_Project.Project3D.GeneralInfo.RoundIX)
+                    myArea = Round(Math.Sqrt(I / A), MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                     r = myArea
 
                     myArea = PI * (Dp ^ 4 - (Dp - 2 * Tp) ^ 4) / (32 * Dp)
-                    Sxx = Round(myArea, Project3D.GeneralInfo.RoundIX)
+                    Sxx = Round(myArea, MOD_3D_Project.Project3D.GeneralInfo.RoundIX)
 
                     myArea = ((Dp ^ 3 - (Dp - 2 * Tp) ^ 3) / 6)
-                    Zxx = Round(myArea, Project3D.GeneralInfo.RoundDX)
+                    Zxx = Round(myArea, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
 
                     PerimeterUser = Dp * PI
 
                 Case 1
                     ' Solid square of side Dp, e.g. Dp=2: A=4, I=1.333, Sxx=1.333, Zxx=2.
                     myArea = Dp ^ 2
-                    A = Round(myArea, Project3D.GeneralInfo.RoundA)
+                    A = Round(myArea, MOD_3D_Project.Project3D.GeneralInfo.RoundA)
                     pa = A
                     myArea = ((Dp) ^ 4) / 12
-                    I = Round(myArea, Project3D.GeneralInfo.RoundIX)
-                    myArea = Round(Math.Sqrt(I / A), Project3D.GeneralInfo.RoundDX)
+                    I = Round(myArea, MOD_3D_Project.Project3D.GeneralInfo.RoundIX)
+                    myArea = Round(Math.Sqrt(I / A), MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                     r = myArea
 
                     myArea = Dp ^ 3 / 6
-                    Sxx = Round(myArea, Project3D.GeneralInfo.RoundIX)
+                    Sxx = Round(myArea, MOD_3D_Project.Project3D.GeneralInfo.RoundIX)
                     myArea = Dp ^ 3 / 4
-                    Zxx = Round(myArea, Project3D.GeneralInfo.RoundIX)
+                    Zxx = Round(myArea, MOD_3D_Project.Project3D.GeneralInfo.RoundIX)
                     PerimeterUser = Dp * 4
 
 
@@ -172,35 +172,35 @@ err1:
                     ' Negative results are clamped to zero before rounding, here and in the HSS
                     ' steps below.
                     myArea = Math.Max(myArea, 0.0#)
-                    A = Round(myArea, Project3D.GeneralInfo.RoundA)
+                    A = Round(myArea, MOD_3D_Project.Project3D.GeneralInfo.RoundA)
                     pa = Dp ^ 2
                     myArea = ((Dp) ^ 4) / 12 - (Dp - 2 * Tp) ^ 4 / 12
                     myArea = Math.Max(myArea, 0.0#)
-                    I = Round(myArea, Project3D.GeneralInfo.RoundIX)
-                    myArea = Round(Math.Sqrt(I / A), Project3D.GeneralInfo.RoundDX)
+                    I = Round(myArea, MOD_3D_Project.Project3D.GeneralInfo.RoundIX)
+                    myArea = Round(Math.Sqrt(I / A), MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                     r = myArea
 
                     myArea = Dp ^ 3 / 6 - (Dp - 2 * Tp) ^ 3 / 6
                     myArea = Math.Max(myArea, 0.0#)
-                    Sxx = Round(myArea, Project3D.GeneralInfo.RoundIX)
+                    Sxx = Round(myArea, MOD_3D_Project.Project3D.GeneralInfo.RoundIX)
                     ' Equals Dp^3/4 minus the same term for the inner side Dp-2Tp. For example,
                     ' Dp=4 and Tp=0.25 give 16-10.719=5.281.
                     myArea = Dp ^ 3 / 4 - (Dp - 2 * Tp) * (0.5 * Dp - Tp) ^ 2
                     myArea = Math.Max(myArea, 0.0#)
-                    Zxx = Round(myArea, Project3D.GeneralInfo.RoundIX)
+                    Zxx = Round(myArea, MOD_3D_Project.Project3D.GeneralInfo.RoundIX)
                     PerimeterUser = Dp * 4
 
             End Select
 
             ' Axial shaft capacity is yield over the net area; QuT starts from the same value.
-            Qshaft = Round(Fy * A * GeneralInfo.ConvFY, Project3D.GeneralInfo.RoundF)
+            Qshaft = Round(Fy * A * MOD_3D_Project.GeneralInfo.ConvFY, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
             QuT = Qshaft
             'recalculate plate parameters
 
             RecalcTorsionParameters(True, True, True)
 
             For iPlate As Integer = 0 To MyPlates.GetUpperBound(0)
-                MyPlates(iPlate).AhelixEffective = MyPlates(iPlate).RecalculateArea(Dp, Project3D.GeneralInfo, pa)
+                MyPlates(iPlate).AhelixEffective = MyPlates(iPlate).RecalculateArea(Dp, MOD_3D_Project.Project3D.GeneralInfo, pa)
             Next iPlate
         End Sub
         ''' <summary>
@@ -214,14 +214,14 @@ err1:
 
             Select Case SectionType
                 Case 0
-                    pa = Round(PI / 4 * Dp ^ 2, Project3D.GeneralInfo.RoundA)
+                    pa = Round(PI / 4 * Dp ^ 2, MOD_3D_Project.Project3D.GeneralInfo.RoundA)
 
                 Case 1
-                    pa = Round(Dp ^ 2, Project3D.GeneralInfo.RoundA)
+                    pa = Round(Dp ^ 2, MOD_3D_Project.Project3D.GeneralInfo.RoundA)
                 Case 2
                     myarea = Dp ^ 2
                     myarea = Math.Max(myarea, 0.0#)
-                    pa = Round(myarea, Project3D.GeneralInfo.RoundA)
+                    pa = Round(myarea, MOD_3D_Project.Project3D.GeneralInfo.RoundA)
             End Select
             Return pa
         End Function
@@ -235,8 +235,8 @@ err1:
             Select Case SectionType
                 Case 0 'hollow section
                     If OptCalcJ = True Then J = PI * (Dp ^ 4 - (Dp - 2 * Tp) ^ 4) / 32
-                    If OptYield = True Then Ty = Fy * GeneralInfo.ConvFY * J / (0.5 * Dp) * GeneralInfo.ConvDX
-                    If OptPlastic = True Then Tplastic = Fu * GeneralInfo.ConvFY * J / (0.5 * Dp) * GeneralInfo.ConvDX
+                    If OptYield = True Then Ty = Fy * MOD_3D_Project.GeneralInfo.ConvFY * J / (0.5 * Dp) * MOD_3D_Project.GeneralInfo.ConvDX
+                    If OptPlastic = True Then Tplastic = Fu * MOD_3D_Project.GeneralInfo.ConvFY * J / (0.5 * Dp) * MOD_3D_Project.GeneralInfo.ConvDX
 
                     If OptCalcJ = True Then
                         ' Pipe, e.g. Dp=4, Tp=0.25: J=10.40, Sxy=5.200.
@@ -248,8 +248,8 @@ err1:
                     ' Square of side Dp, e.g. Dp=4: J=36, Sxy=13.312. The lever arm 0.5*Dp/0.707
                     ' is about half the diagonal, the corner distance.
                     If OptCalcJ = True Then J = 2.25 * (0.5 * Dp) ^ 4
-                    If OptYield = True Then Ty = Fy * GeneralInfo.ConvFY * J / (0.5 * Dp / 0.707) * GeneralInfo.ConvDX
-                    If OptPlastic = True Then Tplastic = Fu * GeneralInfo.ConvFY * J / (0.5 * Dp / 0.707) * GeneralInfo.ConvDX
+                    If OptYield = True Then Ty = Fy * MOD_3D_Project.GeneralInfo.ConvFY * J / (0.5 * Dp / 0.707) * MOD_3D_Project.GeneralInfo.ConvDX
+                    If OptPlastic = True Then Tplastic = Fu * MOD_3D_Project.GeneralInfo.ConvFY * J / (0.5 * Dp / 0.707) * MOD_3D_Project.GeneralInfo.ConvDX
 
                     If OptCalcJ = True Then
                         Sxy = 0.208 * Dp ^ 3
@@ -259,24 +259,24 @@ err1:
                 Case 2 'hss
                     ' Outer square minus inner square, with inner side Dp-2Tp.
                     If OptCalcJ = True Then J = 2.25 * ((0.5 * Dp) ^ 4 - (0.5 * (Dp - 2 * Tp)) ^ 4)
-                    If OptYield = True Then Ty = Fy * GeneralInfo.ConvFY * J / (0.5 * Dp / 0.707) * GeneralInfo.ConvDX
-                    If OptPlastic = True Then Tplastic = Fu * GeneralInfo.ConvFY * J / (0.5 * Dp / 0.707) * GeneralInfo.ConvDX
+                    If OptYield = True Then Ty = Fy * MOD_3D_Project.GeneralInfo.ConvFY * J / (0.5 * Dp / 0.707) * MOD_3D_Project.GeneralInfo.ConvDX
+                    If OptPlastic = True Then Tplastic = Fu * MOD_3D_Project.GeneralInfo.ConvFY * J / (0.5 * Dp / 0.707) * MOD_3D_Project.GeneralInfo.ConvDX
 
                     If OptCalcJ = True Then
                         Sxy = 0.208 * Dp ^ 3 - 0.208 * (Dp - 2 * Tp) ^ 3
                     End If
             End Select
             If OptCalcJ = True Then
-                Sxy = Round(Sxy, Project3D.GeneralInfo.RoundSX)
+                Sxy = Round(Sxy, MOD_3D_Project.Project3D.GeneralInfo.RoundSX)
                 ' Ty comes from Sxy and Fy with unit factors ConvFY and ConvDX, and Tplastic is
                 ' set equal to it.
-                Ty = Sxy * Fy * GeneralInfo.ConvFY * GeneralInfo.ConvDX
+                Ty = Sxy * Fy * MOD_3D_Project.GeneralInfo.ConvFY * MOD_3D_Project.GeneralInfo.ConvDX
                 Tplastic = Ty
             End If
 
-            Ty = Round(Ty, Project3D.GeneralInfo.RoundM)
+            Ty = Round(Ty, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
             ' Tplastic is never below Ty.
-            Tplastic = Math.Max(Ty, Round(Tplastic, Project3D.GeneralInfo.RoundM))
+            Tplastic = Math.Max(Ty, Round(Tplastic, MOD_3D_Project.Project3D.GeneralInfo.RoundM))
 
 
         End Sub
@@ -293,19 +293,19 @@ err1:
             myarea = PI / 4 * (ExternalPipe.Dp ^ 2 - (ExternalPipe.Dp - 2 * ExternalPipe.Tp) ^ 2)
 
 
-            ExternalPipe.A = Round(myarea, Project3D.GeneralInfo.RoundA)
+            ExternalPipe.A = Round(myarea, MOD_3D_Project.Project3D.GeneralInfo.RoundA)
             myarea = PI * (ExternalPipe.Dp ^ 4 - (ExternalPipe.Dp - 2 * ExternalPipe.Tp) ^ 4) / 64
 
 
-            ExternalPipe.I = Round(myarea, Project3D.GeneralInfo.RoundIX)
-            myarea = Round(Math.Sqrt(ExternalPipe.I / ExternalPipe.A), Project3D.GeneralInfo.RoundDX)
+            ExternalPipe.I = Round(myarea, MOD_3D_Project.Project3D.GeneralInfo.RoundIX)
+            myarea = Round(Math.Sqrt(ExternalPipe.I / ExternalPipe.A), MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
             ExternalPipe.r = myarea
 
-            myarea = PipeSxx(ExternalPipe.Dp, ExternalPipe.Tp, Project3D.GeneralInfo.RoundIX)
-            ExternalPipe.Sxx = Round(myarea, Project3D.GeneralInfo.RoundIX)
+            myarea = PipeSxx(ExternalPipe.Dp, ExternalPipe.Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX)
+            ExternalPipe.Sxx = Round(myarea, MOD_3D_Project.Project3D.GeneralInfo.RoundIX)
 
             myarea = ((ExternalPipe.Dp ^ 3 - (ExternalPipe.Dp - 2 * ExternalPipe.Tp) ^ 3) / 6)
-            ExternalPipe.Zxx = Round(myarea, Project3D.GeneralInfo.RoundDX)
+            ExternalPipe.Zxx = Round(myarea, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
 
 
             ExternalPipe.J = PipeJ(ExternalPipe.Dp, ExternalPipe.Tp, 6)
@@ -365,21 +365,21 @@ err1:
 
             ' Strengths are set on RC before the detailed section is built and its envelope
             ' generated.
-            RC.SetFcFy(Concrete, RebarSteel)
+            RC.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
             RC.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
-            DetailedSection.SetFromConcreteSection(RC, 0, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
-            DetailedSection.GenerateEnvelope(RebarSteel, Concrete, RC, ConcreteCodes(ConcCodeIndex), PHI_MAT, Project3D.GeneralInfo, False, False, 0)
+            DetailedSection.SetFromConcreteSection(RC, 0, True, True, True, 0, True, 2, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
+            DetailedSection.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, RC, ConcreteCodes(ConcCodeIndex), PHI_MAT, MOD_3D_Project.Project3D.GeneralInfo, False, False, 0)
 
 
             Dim SC As MOD_ConcreteSections.ConcreteSection = New MOD_ConcreteSections.ConcreteSection(1)
             Dim Ismatrixarray As Boolean
             RC.Copy(SC)
-            SC.SetFcFy(Concrete, RebarSteel)
+            SC.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
             SC.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
 
             DetailedSectionYY = New ConcreteDetailedSection
             DetailedSectionYY.SetFromConcreteSection(SC, PI / 2, True, True, True, 0, True, 2,
-                                            Concrete, RebarSteel, Project3D.GeneralInfo)
+                                            ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
             ' Stays True when there are no steel beams or every beam has type 1 or 5. In that case
             ' the YY envelope is copied from XX instead of generated.
             Ismatrixarray = True
@@ -402,7 +402,7 @@ err1:
                 Array_Copy(DetailedSection.Menv, DetailedSectionYY.Menv)
                 Array_Copy(DetailedSection.Nenv, DetailedSectionYY.Nenv)
             Else
-                DetailedSectionYY.GenerateEnvelope(RebarSteel, Concrete, SC, ConcreteCodes(ConcCodeIndex), PHI_MAT, Project3D.GeneralInfo, False, True, Math.PI / 2)
+                DetailedSectionYY.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, SC, ConcreteCodes(ConcCodeIndex), PHI_MAT, MOD_3D_Project.Project3D.GeneralInfo, False, True, Math.PI / 2)
             End If
 
             ' RC receives the XX envelope, so this must follow GenerateEnvelope above.

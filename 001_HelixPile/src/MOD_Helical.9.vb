@@ -72,7 +72,7 @@ Partial Module MOD_Helical
             End Try
             '-------------------------------------------------------------------------------
 
-            For Each CCF As PileFinArrangement In MyFins
+            For Each CCF As MOD_PileFins.PileFinArrangement In MyFins
                 CCF.LSTART *= U.L
             Next
 
@@ -106,7 +106,7 @@ Partial Module MOD_Helical
 
                 End Try
 
-                For Each CCF As PileFinArrangement In MyFins
+                For Each CCF As MOD_PileFins.PileFinArrangement In MyFins
                     CCF.LSTART = Math.Round(CCF.LSTART, U.rL)
                 Next
 

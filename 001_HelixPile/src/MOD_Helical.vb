@@ -171,12 +171,12 @@ Partial Module MOD_Helical
         H(ITEM).kT = 8
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
         ' This is sqrt(I / A), rounded to RoundA decimal places.
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         ' Ty is typed in here, while entries 5 to 17 derive it from TorqueRating * kT. The value
         ' 32 equals this entry's 4 * 8.
         H(ITEM).Ty = 32 ' kip-ft
@@ -212,11 +212,11 @@ Partial Module MOD_Helical
         H(ITEM).TorqueRating = 6 'kip-ft
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         ' Ty is rounded to whole kip-ft, and Math.Round sends exact halves to the even number. For
         ' example, 6 * 8 = 48 gives Tplastic = 48 * 80 / 65 = 59.08, stored as 59.1.
         H(ITEM).Ty = Math.Round(H(ITEM).TorqueRating * H(ITEM).kT, 0) ' kip-ft
@@ -245,11 +245,11 @@ Partial Module MOD_Helical
         H(ITEM).TorqueRating = 8.7 'kip-ft
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         H(ITEM).Ty = Math.Round(H(ITEM).TorqueRating * H(ITEM).kT, 0) ' kip-ft
         H(ITEM).Tplastic = Math.Round(H(ITEM).Ty * 80 / 65, 1) ' kip-ft
         '
@@ -276,11 +276,11 @@ Partial Module MOD_Helical
         H(ITEM).TorqueRating = 12.7 'kip-ft
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         H(ITEM).Ty = Math.Round(H(ITEM).TorqueRating * H(ITEM).kT, 0) ' kip-ft
         H(ITEM).Tplastic = Math.Round(H(ITEM).Ty * 80 / 65, 1) ' kip-ft
         '
@@ -309,11 +309,11 @@ Partial Module MOD_Helical
         H(ITEM).TorqueRating = 24 'kip-ft
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         H(ITEM).Ty = Math.Round(H(ITEM).TorqueRating * H(ITEM).kT, 0) ' kip-ft
         H(ITEM).Tplastic = Math.Round(H(ITEM).Ty * 80 / 65, 1) ' kip-ft
         '
@@ -340,11 +340,11 @@ Partial Module MOD_Helical
         H(ITEM).TorqueRating = 28 'kip-ft
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         H(ITEM).Ty = Math.Round(H(ITEM).TorqueRating * H(ITEM).kT, 0) ' kip-ft
         H(ITEM).Tplastic = Math.Round(H(ITEM).Ty * 80 / 65, 1) ' kip-ft
         '
@@ -371,11 +371,11 @@ Partial Module MOD_Helical
         H(ITEM).TorqueRating = 29 'kip-ft
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         H(ITEM).Ty = Math.Round(H(ITEM).TorqueRating * H(ITEM).kT, 0) ' kip-ft
         H(ITEM).Tplastic = Math.Round(H(ITEM).Ty * 80 / 65, 1) ' kip-ft
         '
@@ -403,11 +403,11 @@ Partial Module MOD_Helical
         H(ITEM).TorqueRating = 34 'kip-ft
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         H(ITEM).Ty = Math.Round(H(ITEM).TorqueRating * H(ITEM).kT, 0) ' kip-ft
         H(ITEM).Tplastic = Math.Round(H(ITEM).Ty * 80 / 65, 1) ' kip-ft
         '
@@ -435,11 +435,11 @@ Partial Module MOD_Helical
         H(ITEM).TorqueRating = 40 'kip-ft
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         H(ITEM).Ty = Math.Round(H(ITEM).TorqueRating * H(ITEM).kT, 0) ' kip-ft
         H(ITEM).Tplastic = Math.Round(H(ITEM).Ty * 80 / 65, 1) ' kip-ft
         '
@@ -466,11 +466,11 @@ Partial Module MOD_Helical
         H(ITEM).TorqueRating = 45 'kip-ft
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         H(ITEM).Ty = Math.Round(H(ITEM).TorqueRating * H(ITEM).kT, 0) ' kip-ft
         H(ITEM).Tplastic = Math.Round(H(ITEM).Ty * 80 / 65, 1) ' kip-ft
         '
@@ -497,11 +497,11 @@ Partial Module MOD_Helical
         H(ITEM).TorqueRating = 58 'kip-ft
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         H(ITEM).Ty = Math.Round(H(ITEM).TorqueRating * H(ITEM).kT, 0) ' kip-ft
         H(ITEM).Tplastic = Math.Round(H(ITEM).Ty * 80 / 65, 1) ' kip-ft
         '
@@ -528,11 +528,11 @@ Partial Module MOD_Helical
         H(ITEM).TorqueRating = 65 'kip-ft
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         H(ITEM).Ty = Math.Round(H(ITEM).TorqueRating * H(ITEM).kT, 0) ' kip-ft
         H(ITEM).Tplastic = Math.Round(H(ITEM).Ty * 80 / 65, 1) ' kip-ft
         '
@@ -560,11 +560,11 @@ Partial Module MOD_Helical
         H(ITEM).TorqueRating = 74 'kip-ft
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         H(ITEM).Ty = Math.Round(H(ITEM).TorqueRating * H(ITEM).kT, 0) ' kip-ft
         H(ITEM).Tplastic = Math.Round(H(ITEM).Ty * 80 / 65, 1) ' kip-ft
         '
@@ -591,11 +591,11 @@ Partial Module MOD_Helical
         H(ITEM).TorqueRating = 83 'kip-ft
         H(ITEM).Fy = 65 'ksi
         H(ITEM).Fu = 80 'ksi
-        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundDX) 'in4
-        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundSX) 'in3
-        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), Project3D.GeneralInfo.RoundA) 'in
-        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, Project3D.GeneralInfo.RoundIX) 'in4
+        H(ITEM).I = PipeI(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) 'in4
+        H(ITEM).Sxx = PipeSxx(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).Zxx = PipeZ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundSX) 'in3
+        H(ITEM).r = Math.Round(Math.Sqrt(H(ITEM).I / H(ITEM).A), MOD_3D_Project.Project3D.GeneralInfo.RoundA) 'in
+        H(ITEM).J = PipeJ(H(ITEM).Dp, H(ITEM).Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundIX) 'in4
         H(ITEM).Ty = Math.Round(H(ITEM).TorqueRating * H(ITEM).kT, 0) ' kip-ft
         H(ITEM).Tplastic = Math.Round(H(ITEM).Ty * 80 / 65, 1) ' kip-ft
         '
@@ -626,7 +626,7 @@ Partial Module MOD_Helical
         ' index into UnitConvert.
         If MyU = 1 Then Exit Sub 'no unit conversion is needed
         'convert units
-        Dim MyConvertor As UnitConversion = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyU - 1))
+        Dim MyConvertor As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyU - 1))
         For K = 0 To ModMain.HelicalAnchors.GetUpperBound(0)
             ' ModMain.HelicalAnchors sets this bound as well. ModifyUnits runs once per entry
             ' after the defaults loop, so QuT, E and InitialOffset are converted along with the

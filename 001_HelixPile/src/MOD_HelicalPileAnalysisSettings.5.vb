@@ -15,11 +15,11 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 ' The depth range is rounded for display only, e.g. 3.456 shows as 3.46.
                 Dim Li As Single = Math.Round(H.Li(j - 1).Li, 2)
                 Dim Lf As Single = Math.Round(H.Li(j - 1).Lf, 2)
-                S(0, i) = Li & "-" & Lf & GeneralInfo.UnitL & " " & NonHelicalSections(H.Li(j - 1).NonHelicalIndex).quickSummary(0)
-                S(1, i) = NonHelicalSections(H.Li(j - 1).NonHelicalIndex).Name
+                S(0, i) = Li & "-" & Lf & MOD_3D_Project.GeneralInfo.UnitL & " " & ModMain.NonHelicalSections(H.Li(j - 1).NonHelicalIndex).quickSummary(0)
+                S(1, i) = ModMain.NonHelicalSections(H.Li(j - 1).NonHelicalIndex).Name
                 i = i + 1
-                S(0, i) = NonHelicalSections(H.Li(j - 1).NonHelicalIndex).quickSummary(2)
-                S(1, i) = NonHelicalSections(H.Li(j - 1).NonHelicalIndex).quickSummary(3)
+                S(0, i) = ModMain.NonHelicalSections(H.Li(j - 1).NonHelicalIndex).quickSummary(2)
+                S(1, i) = ModMain.NonHelicalSections(H.Li(j - 1).NonHelicalIndex).quickSummary(3)
             Next j
         End Sub
 #End Region

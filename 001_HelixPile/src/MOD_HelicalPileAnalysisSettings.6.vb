@@ -56,7 +56,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             ' This mirrors the "CPT side" row, which needs both a CPT index and a loaded CPT log
             ' list.
             If DS.CPTindex >= 0 Then
-                If Project3D.CPTlogs Is Nothing = False Then KUP += 1
+                If MOD_3D_Project.Project3D.CPTlogs Is Nothing = False Then KUP += 1
 
             End If
 
@@ -105,9 +105,9 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 End If
                 If MyPil.MyPile.ShaftIsGrouted = True Then KUP += 1
                 If MyPil.MyPile.UseProtection = True Then KUP += 1
-                If HelicalAnchors(MyPil.MyPile.Index).HasExternalPipe = True Then KUP += 1
-                If HelicalAnchors(MyPil.MyPile.Index).HasExternalRC = True Then KUP += 1
-                If HelicalAnchors(MyPil.MyPile.Index).HasMechanicalConnection = True Then KUP += 1
+                If ModMain.HelicalAnchors(MyPil.MyPile.Index).HasExternalPipe = True Then KUP += 1
+                If ModMain.HelicalAnchors(MyPil.MyPile.Index).HasExternalRC = True Then KUP += 1
+                If ModMain.HelicalAnchors(MyPil.MyPile.Index).HasMechanicalConnection = True Then KUP += 1
                 KUP += 1
                 ' Counted only as room for the "Torque method" row. Depending on the settings,
                 ' that slot may stay empty.
@@ -136,7 +136,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 KUP += 1
                 If MyPil.MyPile.IsHelical = True Then
                     If MyPil.MyPile.ShaftIsGrouted = True Then
-                        If HelicalAnchors(MyPil.MyPile.Index).SectionType <> 1 Then KUP += 1
+                        If ModMain.HelicalAnchors(MyPil.MyPile.Index).SectionType <> 1 Then KUP += 1
                     End If
                 End If
                 If DS.Stages(MyN).HelicalSettings.SettlementAnalysisCurves > 0 Then KUP += 1
@@ -179,7 +179,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             If UseTexasDOTcone = True Then
                 If DS.SPTindex >= 0 Then
                     Try
-                        If Project3D.SPT_Records(DS.SPTindex).IsTexasCone = True Then KUP += 1
+                        If MOD_3D_Project.Project3D.SPT_Records(DS.SPTindex).IsTexasCone = True Then KUP += 1
                     Catch ex As Exception
 
                     End Try
@@ -189,7 +189,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             If DCP_Method > 0 Then
                 If DS.DCP_Index >= 0 Then
                     Try
-                        If Project3D.DCP_Records.Count >= DS.DCP_Index Then KUP += 1
+                        If MOD_3D_Project.Project3D.DCP_Records.Count >= DS.DCP_Index Then KUP += 1
                     Catch ex As Exception
 
                     End Try
@@ -507,7 +507,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 Case = 2
                     S(1, L) = "SPT: "
                     Try
-                        S(1, L) = S(1, L) & Project3D.SPT_Records(DS.SPTindex).Name
+                        S(1, L) = S(1, L) & MOD_3D_Project.Project3D.SPT_Records(DS.SPTindex).Name
                     Catch ex As Exception
                         S(1, L) = S(1, L) & " NO RECORD"
 
@@ -519,8 +519,8 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 Case Is = 7
                     S(1, L) = "Texas Cone "
                     Try
-                        If Project3D.SPT_Records(DS.SPTindex).IsTexasCone = True Then
-                            S(1, L) = S(1, L) & Project3D.SPT_Records(DS.SPTindex).Name
+                        If MOD_3D_Project.Project3D.SPT_Records(DS.SPTindex).IsTexasCone = True Then
+                            S(1, L) = S(1, L) & MOD_3D_Project.Project3D.SPT_Records(DS.SPTindex).Name
                             Select Case TXdotMethod
                                 Case = 0
                                     S(1, L) = S(1, L) & " (TXDOT)"
@@ -541,7 +541,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 Case = 9
 
                     S(1, L) = "DCP "
-                    S(1, L) = S(1, L) & Project3D.DCP_Records(DS.DCP_Index).Name
+                    S(1, L) = S(1, L) & MOD_3D_Project.Project3D.DCP_Records(DS.DCP_Index).Name
 
                     Select Case DCP_Method
                         Case = 1
@@ -554,7 +554,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                     ' factors CPT".
                     S(0, L) = S(0, L) & " CPT"
                     Try
-                        S(1, L) = S(1, L) & Project3D.CPTlogs(DS.CPTindex).Name
+                        S(1, L) = S(1, L) & MOD_3D_Project.Project3D.CPTlogs(DS.CPTindex).Name
                     Catch ex As Exception
                         S(1, L) = S(1, L) & " NO RECORD"
                     End Try
@@ -634,8 +634,8 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 ' in step when adding a mode.
                 Select Case MyTB.Adhesion_Mode
                     Case = 0
-                        S(1, L) = Math.Round(MyTB.aC1, 3) & ", c1<= " & Math.Round(MyTB.Clim1, Project3D.GeneralInfo.RoundF) &
-                        MOD_3D_Project.GeneralInfo.UnitS & ", " & Math.Round(MyTB.aC2, 3) & ", c2<= " & Math.Round(MyTB.Clim2, Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS
+                        S(1, L) = Math.Round(MyTB.aC1, 3) & ", c1<= " & Math.Round(MyTB.Clim1, MOD_3D_Project.Project3D.GeneralInfo.RoundF) &
+                        MOD_3D_Project.GeneralInfo.UnitS & ", " & Math.Round(MyTB.aC2, 3) & ", c2<= " & Math.Round(MyTB.Clim2, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS
 
                     Case = 1
                         S(1, L) = Math.Round(MyTB.aC1, 3) & ", c1<= " & Math.Round(MyTB.Cmult, 3)
@@ -645,7 +645,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                         ' 1).S, rounded to RoundF + 1 digits.
                         Dim muls As Double = 1.12
                         If MOD_3D_Project.GeneralInfo.UnitSystem = 2 Then muls = 56.2
-                        If MOD_3D_Project.GeneralInfo.UnitSystem > 2 Then muls = Math.Round(56.2 * UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).S, Project3D.GeneralInfo.RoundF + 1)
+                        If MOD_3D_Project.GeneralInfo.UnitSystem > 2 Then muls = Math.Round(56.2 * UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).S, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
                         S(1, L) = muls & MOD_3D_Project.GeneralInfo.UnitS & "/(Su or c')"
 
                     Case = 3
@@ -746,7 +746,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             If UseTexasDOTcone = True Then
                 If DS.SPTindex >= 0 Then
                     Try
-                        If Project3D.SPT_Records(DS.SPTindex).IsTexasCone = True Then
+                        If MOD_3D_Project.Project3D.SPT_Records(DS.SPTindex).IsTexasCone = True Then
                             L += 1
                             S(0, L) = "Texas Cone skin friction"
                             Select Case TXdotMethod
@@ -768,7 +768,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                     Try
                         ' This uses the same index test as the count at 149, so the row is written
                         ' exactly when it was counted.
-                        If Project3D.DCP_Records.Count >= DS.DCP_Index Then
+                        If MOD_3D_Project.Project3D.DCP_Records.Count >= DS.DCP_Index Then
                             L += 1
                             S(0, L) = "DCP (DHP) Method"
                             Select Case DCP_Method
@@ -830,7 +830,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             Select Case MyTB.Adhesion_Mode
                 Case = 0
                     S(0, L) = MyPT & "Reduce c, " & GREEK_ALPHA & "c"
-                    S(1, L) = Math.Round(MyTB.aC1, 3) & ", c1<= " & Math.Round(MyTB.Clim1, Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS & ", " & Math.Round(MyTB.aC2, 3) & ", c2<= " & Math.Round(MyTB.Clim2, Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS
+                    S(1, L) = Math.Round(MyTB.aC1, 3) & ", c1<= " & Math.Round(MyTB.Clim1, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS & ", " & Math.Round(MyTB.aC2, 3) & ", c2<= " & Math.Round(MyTB.Clim2, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS
                 Case = 1
                     S(0, L) = MyPT & "Reduce c, " & GREEK_ALPHA
                     S(1, L) = Math.Round(MyTB.aC1, 3) & ", c1<= " & Math.Round(MyTB.Cmult, 3)
@@ -840,7 +840,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                     S(0, L) = MyPT & "Reduce c, " & GREEK_ALPHA
                     Dim muls As Double = 1.12
                     If MOD_3D_Project.GeneralInfo.UnitSystem = 2 Then muls = 56.2
-                    If MOD_3D_Project.GeneralInfo.UnitSystem > 2 Then muls = Math.Round(56.2 * UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).S, Project3D.GeneralInfo.RoundF + 1)
+                    If MOD_3D_Project.GeneralInfo.UnitSystem > 2 Then muls = Math.Round(56.2 * UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).S, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
                     S(1, L) = muls & MOD_3D_Project.GeneralInfo.UnitS & "/(Su or c')"
 
                 Case = 3
@@ -879,7 +879,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             If UseLimitingEffectiveStress = True Then
                 L += 1
                 S(0, L) = "Limit vert. stress"
-                S(1, L) = Math.Round(LimitSVE, Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS
+                S(1, L) = Math.Round(LimitSVE, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS
             End If
 
             If LimitShaftResistanceMode > 0 Then
@@ -930,9 +930,9 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
             End If
             If DS.CPTindex >= 0 Then
-                If Project3D.CPTlogs Is Nothing = False Then
+                If MOD_3D_Project.Project3D.CPTlogs Is Nothing = False Then
                     L += 1
-                    S(0, L) = "CPT side: " & Project3D.CPTlogs(DS.CPTindex).Name
+                    S(0, L) = "CPT side: " & MOD_3D_Project.Project3D.CPTlogs(DS.CPTindex).Name
 
                     MyPT = " "
 
@@ -1016,7 +1016,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 L += 1
                 S(0, L) = "Ave. Risk Rating ARR"
                 Dim myarr As Double = RiskSettings.Return_AverageRiskRating(myWM)
-                S(1, L) = Math.Round(myarr, 3) & ": " & PileRiskRating.Return_RiskDescription(myarr)
+                S(1, L) = Math.Round(myarr, 3) & ": " & MOD_RiskRatingClass.PileRiskRating.Return_RiskDescription(myarr)
 
                 L += 1
                 S(0, L) = "Geotech " & GREEK_PHI & ".g"
@@ -1082,11 +1082,11 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
                 If MyPil.MyLoads.TotalLoadXmax(MyN) <> 0.0# Or MyPil.MyLoads.TotalLoadXmin(MyN) <> 0.0# Then
                     L += 1
-                    MyS = Math.Round(MyPil.MyLoads.TotalLoadXmax(MyN), Project3D.GeneralInfo.RoundF)
+                    MyS = Math.Round(MyPil.MyLoads.TotalLoadXmax(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                     ' The load with the larger magnitude is shown, keeping its sign. For example,
                     ' max 12 and min -20 show -20.
                     If MyPil.MyLoads.TotalLoadXmax(MyN) < Math.Abs(MyPil.MyLoads.TotalLoadXmin(MyN)) Then
-                        MyS = Math.Round(MyPil.MyLoads.TotalLoadXmin(MyN), Project3D.GeneralInfo.RoundF)
+                        MyS = Math.Round(MyPil.MyLoads.TotalLoadXmin(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                     End If
                     S(0, L) = "Lateral load"
                     S(1, L) = MyS & " " & MOD_3D_Project.GeneralInfo.UnitF

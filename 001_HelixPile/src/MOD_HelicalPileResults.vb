@@ -1026,15 +1026,15 @@ Module MOD_HelicalPileResults
                 For i = 0 To Zdepth.GetUpperBound(0)
                     c = i + 2
                     S(0, c) = Math.Round(Zdepth(i), 3)
-                    S(1, c) = Math.Round(FdepthCOMP(i), Project3D.GeneralInfo.RoundF)
-                    S(2, c) = Math.Round(FdepthCOMP_ULT(i), Project3D.GeneralInfo.RoundF)
+                    S(1, c) = Math.Round(FdepthCOMP(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    S(2, c) = Math.Round(FdepthCOMP_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
-                    S(3, c) = Math.Round(FdepthTEN(i), Project3D.GeneralInfo.RoundF)
-                    S(4, c) = Math.Round(FdepthTEN_ULT(i), Project3D.GeneralInfo.RoundF)
+                    S(3, c) = Math.Round(FdepthTEN(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    S(4, c) = Math.Round(FdepthTEN_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                     ' Torque is interpolated at each capacity depth. N/A is shown when the depth
                     ' falls outside what Find_VALatX can interpolate.
                     If Find_VALatX(Ztorque, TtorqueCalc, Zdepth(i), TempT, 0) Then
-                        S(5, c) = Math.Round(TempT, Project3D.GeneralInfo.RoundM)
+                        S(5, c) = Math.Round(TempT, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                     Else
                         S(5, c) = "N/A"
                     End If
@@ -1043,11 +1043,11 @@ Module MOD_HelicalPileResults
                 For i = 0 To Zdepth.GetUpperBound(0)
                     c = i + 2
                     S(0, c) = Math.Round(Zdepth(i), 3)
-                    S(1, c) = Math.Round(FdepthCOMP(i), Project3D.GeneralInfo.RoundF)
-                    S(2, c) = Math.Round(FdepthCOMP_ULT(i), Project3D.GeneralInfo.RoundF)
+                    S(1, c) = Math.Round(FdepthCOMP(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    S(2, c) = Math.Round(FdepthCOMP_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
-                    S(3, c) = Math.Round(FdepthTEN(i), Project3D.GeneralInfo.RoundF)
-                    S(4, c) = Math.Round(FdepthTEN_ULT(i), Project3D.GeneralInfo.RoundF)
+                    S(3, c) = Math.Round(FdepthTEN(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    S(4, c) = Math.Round(FdepthTEN_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
 
                 Next
             End If
@@ -1518,7 +1518,7 @@ L0:
                 X(0) = SP.Z
                 X(1) = Zelev(iUB)
 
-                Y(0) = Math.Abs(HelicalAnchors(SP.MyPile.Index).Ty)
+                Y(0) = Math.Abs(ModMain.HelicalAnchors(SP.MyPile.Index).Ty)
                 Y(1) = Y(0)
 
                 Draw_NewSingleArrayGraph(g, Y, X, 1, MyGrdPrms, ModMain.DrawResultsSettings(40), MyGrdPrms.ScaleX, zeroX, Xo, Yo, False, "", 2, Brushes.LightBlue, False, MyGrdPrms, 2, MyFont)
@@ -1566,10 +1566,10 @@ L0:
                 For i = 0 To iUB
                     c = 2 + i
                     S(0, c) = Math.Round(Ztorque(i), 3)
-                    S(1, c) = Math.Round(TtorqueCalc(i), Project3D.GeneralInfo.RoundM)
+                    S(1, c) = Math.Round(TtorqueCalc(i), MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                     If optPU Then
-                        S(2, c) = Math.Round(FdepthCOMP(i), Project3D.GeneralInfo.RoundF)
-                        S(3, c) = Math.Round(FdepthCOMP_ULT(i), Project3D.GeneralInfo.RoundF)
+                        S(2, c) = Math.Round(FdepthCOMP(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                        S(3, c) = Math.Round(FdepthCOMP_ULT(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                     End If
                 Next
 
@@ -1626,7 +1626,7 @@ L0:
                         End Select
                 End Select
 
-                C = interpolatedColor(MyStress)
+                C = ModMain.interpolatedColor(MyStress)
             Catch ex As Exception
 
             End Try
@@ -1703,14 +1703,14 @@ L0:
                 S(3, i) = MyS
                 ' Head values come from point 0 of each stage. DS.Stages must hold at least as
                 ' many stages as IsActive.
-                S(4, i) = Math.Round(StressPoints(ST).PYpileRES(0).VBOT_XX, Project3D.GeneralInfo.RoundF)
-                S(5, i) = Math.Round(StressPoints(ST).PYpileRES(0).DX, Project3D.GeneralInfo.RoundDX)
+                S(4, i) = Math.Round(StressPoints(ST).PYpileRES(0).VBOT_XX, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(5, i) = Math.Round(StressPoints(ST).PYpileRES(0).DX, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                 TempD = ReturnMaxLatMoment(ST)
-                S(6, i) = Math.Round(TempD, Project3D.GeneralInfo.RoundM)
-                S(7, i) = Math.Round(StressPoints(ST).PYpileRES(0).VBOT_YY, Project3D.GeneralInfo.RoundF)
-                S(8, i) = Math.Round(StressPoints(ST).PYpileRES(0).DY, Project3D.GeneralInfo.RoundDX)
+                S(6, i) = Math.Round(TempD, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+                S(7, i) = Math.Round(StressPoints(ST).PYpileRES(0).VBOT_YY, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                S(8, i) = Math.Round(StressPoints(ST).PYpileRES(0).DY, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                 TempD = ReturnMaxLatMomentYY(ST)
-                S(9, i) = Math.Round(TempD, Project3D.GeneralInfo.RoundM)
+                S(9, i) = Math.Round(TempD, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
 
             Next
         End Sub
@@ -1741,9 +1741,9 @@ L0:
                 For i = 0 To ITB
                     c = i + 2
                     S(0, c) = i
-                    S(1, c) = Math.Round(DX(i), Project3D.GeneralInfo.RoundDX)
-                    S(2, c) = Math.Round(Pu(i), Project3D.GeneralInfo.RoundF)
-                    S(3, c) = Math.Round(M(i), Project3D.GeneralInfo.RoundM)
+                    S(1, c) = Math.Round(DX(i), MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                    S(2, c) = Math.Round(Pu(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    S(3, c) = Math.Round(M(i), MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                 Next
             End If
 
@@ -1805,21 +1805,21 @@ L0:
                     S(0, C) = i
                     S(1, C) = Math.Round(StressPoints(0).Z(i), 3)
                     S(2, C) = Math.Round(StressPoints(0).X(i), 3)
-                    S(3, C) = Math.Round(P(i).MTOP_XX, Project3D.GeneralInfo.RoundM)
-                    S(4, C) = Math.Round(P(i).MBOT_XX, Project3D.GeneralInfo.RoundM)
-                    S(5, C) = Math.Round(P(i).VTOP_XX, Project3D.GeneralInfo.RoundF + 1)
-                    S(6, C) = Math.Round(P(i).VBOT_XX, Project3D.GeneralInfo.RoundF + 1)
-                    S(7, C) = Math.Round(P(i).DX, Project3D.GeneralInfo.RoundDX)
-                    S(8, C) = Math.Round(P(i).HReaction_XX, Project3D.GeneralInfo.RoundF + 1)
+                    S(3, C) = Math.Round(P(i).MTOP_XX, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+                    S(4, C) = Math.Round(P(i).MBOT_XX, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+                    S(5, C) = Math.Round(P(i).VTOP_XX, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
+                    S(6, C) = Math.Round(P(i).VBOT_XX, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
+                    S(7, C) = Math.Round(P(i).DX, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                    S(8, C) = Math.Round(P(i).HReaction_XX, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
 
-                    S(9, C) = Math.Round(P(i).MTOP_YY, Project3D.GeneralInfo.RoundM)
-                    S(10, C) = Math.Round(P(i).MBOT_YY, Project3D.GeneralInfo.RoundM)
-                    S(11, C) = Math.Round(P(i).VTOP_YY, Project3D.GeneralInfo.RoundF + 1)
-                    S(12, C) = Math.Round(P(i).VBOT_YY, Project3D.GeneralInfo.RoundF + 1)
-                    S(13, C) = Math.Round(P(i).DY, Project3D.GeneralInfo.RoundDX)
-                    S(14, C) = Math.Round(P(i).HReaction_YY, Project3D.GeneralInfo.RoundF + 1)
+                    S(9, C) = Math.Round(P(i).MTOP_YY, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+                    S(10, C) = Math.Round(P(i).MBOT_YY, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+                    S(11, C) = Math.Round(P(i).VTOP_YY, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
+                    S(12, C) = Math.Round(P(i).VBOT_YY, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
+                    S(13, C) = Math.Round(P(i).DY, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                    S(14, C) = Math.Round(P(i).HReaction_YY, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
 
-                    S(15, C) = Math.Round(P(i).EI, Project3D.GeneralInfo.RoundF + 1)
+                    S(15, C) = Math.Round(P(i).EI, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
                     S(16, C) = P(i).THETA
                 Next
             End If
@@ -2111,10 +2111,10 @@ L0:
                     ' A stage without a positive ultimate capacity shows N/A in every value column
                     ' but keeps its stage label.
                     If Supports(iH).MyRes.PYcriteria(i).PultGEO > 0 Then
-                        S(1, c) = Math.Round(Supports(iH).MyRes.PYcriteria(i).PultGEO, Project3D.GeneralInfo.RoundF)
-                        S(2, c) = Math.Round(Supports(iH).MyRes.PYcriteria(i).yUltGEO, Project3D.GeneralInfo.RoundDX)
-                        S(3, c) = Math.Round(Supports(iH).MyRes.PYcriteria(i).PallGEO, Project3D.GeneralInfo.RoundF)
-                        S(4, c) = Math.Round(Supports(iH).MyRes.PYcriteria(i).yALLGEO, Project3D.GeneralInfo.RoundDX)
+                        S(1, c) = Math.Round(Supports(iH).MyRes.PYcriteria(i).PultGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                        S(2, c) = Math.Round(Supports(iH).MyRes.PYcriteria(i).yUltGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
+                        S(3, c) = Math.Round(Supports(iH).MyRes.PYcriteria(i).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                        S(4, c) = Math.Round(Supports(iH).MyRes.PYcriteria(i).yALLGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                     Else
                         For ii = 1 To S.GetUpperBound(0)
                             S(ii, c) = "N/A"
@@ -2149,8 +2149,8 @@ L0:
                 For i = 0 To iUB
                     c = i + 2
                     S(0, c) = i
-                    S(1, c) = Math.Round(PY.P(i), Project3D.GeneralInfo.RoundF)
-                    S(2, c) = Math.Round(PY.y(i), Project3D.GeneralInfo.RoundDX)
+                    S(1, c) = Math.Round(PY.P(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF)
+                    S(2, c) = Math.Round(PY.y(i), MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
 
                 Next
 

@@ -119,7 +119,7 @@ Partial Module MOD_Helical
             T(1) = New TorqueFactorProfile
             T(1).SetDefaultUserLargeDiameter()
             If MyI.UnitSystem > 1 Then
-                Dim U As UnitConversion = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(0), ModMain.UnitConvert(MyI.UnitSystem - 1))
+                Dim U As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(ModMain.UnitConvert(0), ModMain.UnitConvert(MyI.UnitSystem - 1))
                 T(0).ModifyUnits(U, True)
                 T(1).ModifyUnits(U, True)
             End If
@@ -415,7 +415,7 @@ Partial Module MOD_Helical
                         ' read. UnitSystem must come before the plates, or the comparison uses the
                         ' previous MyU.
                         If MyU <> MyUnits Then
-                            Dim U As UnitConversion = DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(MyUnits - 1))
+                            Dim U As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(MyUnits - 1))
                             HP.ModifyUnits(U, True)
                         End If
                         PL.Add(HP)
@@ -460,7 +460,7 @@ Partial Module MOD_Helical
                 Next i
                 If GenName Then
                     For i As Integer = 0 To PL.Count - 1
-                        Name &= "S" & Math.Round(PL(i).Dh, Project3D.GeneralInfo.RoundDX)
+                        Name &= "S" & Math.Round(PL(i).Dh, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)
                     Next i
 
                 End If

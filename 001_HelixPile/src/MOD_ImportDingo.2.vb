@@ -88,10 +88,10 @@ Partial Friend Module MOD_ImportDingo
                     ' FirstSection is the last index before this pile's sections are added, so
                     ' this pile owns indices FirstSection+1 to LastSection. The difference
                     ' between the two is how many sections were added.
-                    Dim FirstSection As Integer = NonHelicalSections.Count - 1
-                    NonHelicalSections.AddRange(mySec) 'add the NH sections to the common pool
+                    Dim FirstSection As Integer = ModMain.NonHelicalSections.Count - 1
+                    ModMain.NonHelicalSections.AddRange(mySec) 'add the NH sections to the common pool
 
-                    Dim LastSection As Integer = NonHelicalSections.Count - 1
+                    Dim LastSection As Integer = ModMain.NonHelicalSections.Count - 1
                     Dim TotalLengthToExcavate As Double = 0.0
 
                     ' With exactly one section, it spans the full pile length. If no sections
@@ -178,7 +178,7 @@ Partial Friend Module MOD_ImportDingo
                     ' this line, even if the pile later fails inside the Try.
                     iDS += 1
                     If iDS > P3.DesignSections.GetUpperBound(0) Then
-                        Call ADD_DesignSection(P3.DesignSections, False)
+                        Call MOD_DesignSection.ADD_DesignSection(P3.DesignSections, False)
                     End If
                     With P3.DesignSections(iDS)
 
@@ -259,7 +259,7 @@ Partial Friend Module MOD_ImportDingo
                         .Supports(0).ResetLoad(0, 1.0, 0.0, 0.0)
 
                         ' Link to load test if available
-                        .Stages(0).LoadTestIndex = LoadTest.ReturnIndexFromPileID(LoadTestRecords, MyPile.Id)
+                        .Stages(0).LoadTestIndex = MOD_LoadTest.LoadTest.ReturnIndexFromPileID(MOD_LoadTest.LoadTestRecords, MyPile.Id)
                         ' A boring whose top is at 0 is moved up to a positive pile head
                         ' elevation.
                         If P3.Borings.Item(.BoringIndex).EL(1) = 0 Then
@@ -292,8 +292,8 @@ Partial Friend Module MOD_ImportDingo
 
                         ' If a load test is attached, update name
                         If .Stages(0).LoadTestIndex >= 0 Then
-                            .Name += " - Test: " + LoadTestRecords(.Stages(0).LoadTestIndex).Name
-                            .Stages(0).Name = "Test: " + LoadTestRecords(.Stages(0).LoadTestIndex).Name
+                            .Name += " - Test: " + MOD_LoadTest.LoadTestRecords(.Stages(0).LoadTestIndex).Name
+                            .Stages(0).Name = "Test: " + MOD_LoadTest.LoadTestRecords(.Stages(0).LoadTestIndex).Name
                             .Stages(0).HelicalSettings.PerformSettlementAnalysis = True
                             .Stages(0).HelicalSettings.PerformDepthAnalysis = False
                             .Stages(0).HelicalSettings.Settlement_Ymax = 5.0
@@ -348,12 +348,12 @@ Partial Friend Module MOD_ImportDingo
                         End If
 
                         ' === ADD ADDITIONAL STAGES FOR LOAD TESTS ===
-                        Dim myidx = MOD_LoadTest.LoadTest.ReturnListFromPileID(LoadTestRecords, MyPile.Id)
+                        Dim myidx = MOD_LoadTest.LoadTest.ReturnListFromPileID(MOD_LoadTest.LoadTestRecords, MyPile.Id)
                         If Not myidx Is Nothing AndAlso myidx.Count > 1 Then
                             For jidx As Integer = 1 To myidx.Count - 1
                                 Call .AddStage(.Stages, jidx)
                                 .Stages(jidx).LoadTestIndex = myidx.Item(jidx)
-                                .Stages(jidx).Name = "Test: " + LoadTestRecords(.Stages(jidx).LoadTestIndex).Name
+                                .Stages(jidx).Name = "Test: " + MOD_LoadTest.LoadTestRecords(.Stages(jidx).LoadTestIndex).Name
                             Next
                         End If
                         ' Loads must differ per stage so that each test stage can carry its
@@ -364,7 +364,7 @@ Partial Friend Module MOD_ImportDingo
                         ' compression +1.
                         For js As Integer = 0 To .GetNumberOfStages
                             If .Stages(js).LoadTestIndex >= 0 Then
-                                If LoadTestRecords(.Stages(js).LoadTestIndex).IsTensionTest Then
+                                If MOD_LoadTest.LoadTestRecords(.Stages(js).LoadTestIndex).IsTensionTest Then
                                     .Supports(0).MyLoads.MyLoads(0).VAL(js).FZ = -1.0 'to be redefined
                                 Else
                                     .Supports(0).MyLoads.MyLoads(0).VAL(js).FZ = 1.0
@@ -373,7 +373,7 @@ Partial Friend Module MOD_ImportDingo
                         Next
 
                         ' === ADD ADDITIONAL STAGES FOR LATERAL LOAD TESTS ===
-                        Dim myidxa = MOD_LoadTest.LoadTest.ReturnListFromPileID(LoadTestRecordsLat, MyPile.Id)
+                        Dim myidxa = MOD_LoadTest.LoadTest.ReturnListFromPileID(MOD_LoadTest.LoadTestRecordsLat, MyPile.Id)
                         ' Lateral tests start at stage 0 and reuse the existing stages, adding
                         ' new ones only beyond the current last index. A pile with a single
                         ' lateral test gets no lateral link here.
@@ -384,7 +384,7 @@ Partial Friend Module MOD_ImportDingo
                                     Call .AddStage(.Stages, jidx)
                                 End If
                                 .Stages(jidx).LateralLoadIndex = myidxa.Item(jidx)
-                                .Stages(jidx).Name = "Lat Test: " + LoadTestRecordsLat(.Stages(jidx).LateralLoadIndex).Name
+                                .Stages(jidx).Name = "Lat Test: " + MOD_LoadTest.LoadTestRecordsLat(.Stages(jidx).LateralLoadIndex).Name
                             Next
                         End If
 

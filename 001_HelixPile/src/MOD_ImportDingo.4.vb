@@ -41,7 +41,7 @@ Partial Module MOD_ImportDingo
             ' --- 2. Grupiši layer-e po LocationId i kreiraj Borings ---
             P3.Borings.Clear()
             ' Entry 0 is a default boring, so a count of 1 means nothing was imported.
-            P3.Borings.Add(New Boring(False))
+            P3.Borings.Add(New BoringHelpers.Boring(False))
             Dim grouped = d.GeologyLayers.GroupBy(Function(o) o.LocationId)
 
             Dim referentElevation As Double = 0.0
@@ -61,7 +61,7 @@ Partial Module MOD_ImportDingo
                     If String.IsNullOrWhiteSpace(ID) Then Continue For
 
                     ' Kreiraj novu Boring klasu
-                    Dim bor As New Boring(False)
+                    Dim bor As New BoringHelpers.Boring(False)
 
                     'remove default layer - it should start at El 0
                     bor.Name = ID
@@ -82,7 +82,7 @@ Partial Module MOD_ImportDingo
                             sl.EL = referentElevation - layer.TopDepth.GetValueOrDefault(0)
                             sl.LayerIndx = ix
                             sl.OCR = Math.Max(1, P3.Soils(ix).OCR)
-                            sl.Ko = Ko_nOCR(P3.Soils(ix), sl.OCR)
+                            sl.Ko = MODsoils.Ko_nOCR(P3.Soils(ix), sl.OCR)
                             bor.MyLayers.Add(sl)
                         End If
                     Next
@@ -118,7 +118,7 @@ Partial Module MOD_ImportDingo
             Next
             'iBoringName je broj
             If P3.Borings.Count = 1 Then
-                Dim dummyBor As New Boring(False)
+                Dim dummyBor As New BoringHelpers.Boring(False)
                 dummyBor.MyLayers.Add(New SoilLayer With {.EL = 0, .LayerIndx = 1, .Ko = 0.5, .OCR = 1})
             End If
             'pakujemo imena da bude kraci string

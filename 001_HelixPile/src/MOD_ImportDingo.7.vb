@@ -59,7 +59,7 @@ Partial Module MOD_ImportDingo
 
                 ' Create a new SPT_Point object for each sample
                 For i = 0 To orderedResults.Count - 1
-                    Dim point As New SPT_Point()
+                    Dim point As New MOD_SPT.SPT_Point()
                     ' A missing depth or test value becomes zero.
                     point.Z = If(orderedResults(i).Depth, 0)
                     point.SPT = If(orderedResults(i).TestValue, 0)

@@ -114,15 +114,15 @@ Partial Module MOD_ImportDingo
             If DingoF IsNot Nothing Then
 
                 If P3.GeneralInfo.UnitSystem <> UnitSystem.English_ft Then
-                    Call ModifyUnitsNew(P3.GeneralInfo.UnitSystem - 1, SDM.DependentVariableType.Force, UnitConvert, True, P3.DesignSections, False)
+                    Call ModMain.ModifyUnitsNew(P3.GeneralInfo.UnitSystem - 1, SDM.DependentVariableType.Force, UnitConvert, True, P3.DesignSections, False)
                 End If
 
                 ' These are cleared here because ImportDingoLoadTests returns early when there are
                 ' no static load tests, which would otherwise leave records from an earlier import
                 ' in place.
-                LoadTestRecords = Nothing
-                LoadTestRecordsLat = Nothing
-                NonHelicalSections.Clear()
+                MOD_LoadTest.LoadTestRecords = Nothing
+                MOD_LoadTest.LoadTestRecordsLat = Nothing
+                ModMain.NonHelicalSections.Clear()
 
                 Call SetProjectInfoFromInfo(DingoF, P3.GeneralInfo)
 
@@ -153,16 +153,16 @@ Partial Module MOD_ImportDingo
             If DingoF IsNot Nothing Then
 
                 If P3.GeneralInfo.UnitSystem <> UnitSystem.English_ft Then
-                    Call ModifyUnitsNew(P3.GeneralInfo.UnitSystem - 1, SDM.DependentVariableType.Force, UnitConvert, True, P3.DesignSections, False)
+                    Call ModMain.ModifyUnitsNew(P3.GeneralInfo.UnitSystem - 1, SDM.DependentVariableType.Force, UnitConvert, True, P3.DesignSections, False)
                 End If
 
-                LoadTestRecords = Nothing
-                LoadTestRecordsLat = Nothing
+                MOD_LoadTest.LoadTestRecords = Nothing
+                MOD_LoadTest.LoadTestRecordsLat = Nothing
                 ' Unlike the text import, the Excel import also clears any existing CPT logs and
                 ' SPT records before adding the imported ones.
                 P3.CPTlogs = New List(Of CPTlog)
                 P3.SPT_Records = New List(Of SPT_Record)
-                NonHelicalSections.Clear()
+                ModMain.NonHelicalSections.Clear()
 
                 Call SetProjectInfoFromInfo(DingoF, P3.GeneralInfo)
 
@@ -265,7 +265,7 @@ Partial Module MOD_ImportDingo
                 End If
             Next
 
-            Dim cLoadTest As New List(Of LoadTest)
+            Dim cLoadTest As New List(Of MOD_LoadTest.LoadTest)
             ' Step 2: Create one load test per pile per test number
             For Each pileId As String In compressionTestsByPile.Keys
                 Dim pileTests As List(Of DingoStaticLoadTestResult) = compressionTestsByPile(pileId)
@@ -286,7 +286,7 @@ Partial Module MOD_ImportDingo
                 For Each testId As String In testsByNumber.Keys
                     Dim testData As List(Of DingoStaticLoadTestResult) = testsByNumber(testId)
                     ' Create a new load test
-                    Dim lT As New LoadTest
+                    Dim lT As New MOD_LoadTest.LoadTest
                     lT.Name = $"Pile {pileId} - Test {testId}"
                     lT.PileID = pileId
                     ' This is provisional. LoadTestType is replaced further down from the test's
@@ -313,18 +313,18 @@ Partial Module MOD_ImportDingo
             If cLoadTest.Count > 0 Then
                 ' Records follow the order in which the dictionaries enumerate pile ids, then test
                 ' ids within each pile.
-                ReDim LoadTestRecords(cLoadTest.Count - 1)
+                ReDim MOD_LoadTest.LoadTestRecords(cLoadTest.Count - 1)
                 For i As Integer = 0 To cLoadTest.Count - 1
-                    LoadTestRecords(i) = cLoadTest(i)
+                    MOD_LoadTest.LoadTestRecords(i) = cLoadTest(i)
                     ' LoadType is derived from the displacement data, and only an UpliftCreep
                     ' result marks the record as a tension test.
-                    LoadTestRecords(i).LoadType = LoadTestRecords(i).GetLoadTypeFromDisplacementSum
-                    If LoadTestRecords(i).LoadType = LoadTestClass.LoadType.UpliftCreep Then LoadTestRecords(i).IsTensionTest = True
+                    MOD_LoadTest.LoadTestRecords(i).LoadType = MOD_LoadTest.LoadTestRecords(i).GetLoadTypeFromDisplacementSum
+                    If MOD_LoadTest.LoadTestRecords(i).LoadType = LoadTestClass.LoadType.UpliftCreep Then MOD_LoadTest.LoadTestRecords(i).IsTensionTest = True
                 Next
             End If
 
 
-            Dim LatLoadTests As New List(Of LoadTest)
+            Dim LatLoadTests As New List(Of MOD_LoadTest.LoadTest)
             ' Step 3: Create one lateral load test per pile per test number
             For Each pileId As String In lateralTestsByPile.Keys
                 Dim pileTests As List(Of DingoStaticLoadTestResult) = lateralTestsByPile(pileId)
@@ -343,7 +343,7 @@ Partial Module MOD_ImportDingo
                 For Each testId As String In testsByNumber.Keys
                     Dim testData As List(Of DingoStaticLoadTestResult) = testsByNumber(testId)
                     ' Create a new load test
-                    Dim lT As New LoadTest
+                    Dim lT As New MOD_LoadTest.LoadTest
                     lT.Name = $"Pile {pileId} - Test {testId}"
                     lT.PileID = pileId
                     lT.IsLateralLoadTest = True
@@ -359,12 +359,12 @@ Partial Module MOD_ImportDingo
                 Next
             Next
             If LatLoadTests.Count > 0 Then
-                ReDim LoadTestRecordsLat(LatLoadTests.Count - 1)
+                ReDim MOD_LoadTest.LoadTestRecordsLat(LatLoadTests.Count - 1)
                 For i As Integer = 0 To LatLoadTests.Count - 1
-                    LoadTestRecordsLat(i) = LatLoadTests(i)
+                    MOD_LoadTest.LoadTestRecordsLat(i) = LatLoadTests(i)
                     ' Lateral records keep whatever LoadType the LoadTest defaults to, because
                     ' only the compression records derive it.
-                    LoadTestRecordsLat(i).IsLateralLoadTest = True
+                    MOD_LoadTest.LoadTestRecordsLat(i).IsLateralLoadTest = True
                 Next
             End If
         End Sub

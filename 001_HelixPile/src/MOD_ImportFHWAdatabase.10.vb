@@ -62,33 +62,33 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     Private Sub CleanupMergedLoadTests(ByRef P3 As Project3D_Deep)
         Try
-            If LoadTestRecords Is Nothing OrElse LoadTestRecords.Length = 0 Then Return
+            If MOD_LoadTest.LoadTestRecords Is Nothing OrElse MOD_LoadTest.LoadTestRecords.Length = 0 Then Return
             Dim originalToNewMapping As New Dictionary(Of Integer, Integer)
-            Dim newLoadTestList As New List(Of LoadTest)
+            Dim newLoadTestList As New List(Of MOD_LoadTest.LoadTest)
 
-            For i As Integer = 0 To LoadTestRecords.GetUpperBound(0)
-                If LoadTestRecords(i) IsNot Nothing AndAlso Not LoadTestRecords(i).Name.ToUpper().Contains("MERGED - DELETED") Then
+            For i As Integer = 0 To MOD_LoadTest.LoadTestRecords.GetUpperBound(0)
+                If MOD_LoadTest.LoadTestRecords(i) IsNot Nothing AndAlso Not MOD_LoadTest.LoadTestRecords(i).Name.ToUpper().Contains("MERGED - DELETED") Then
                     ' Every original index gets a mapping entry, so the mapping's Count is the
                     ' original record count used in the summary below.
                     originalToNewMapping(i) = newLoadTestList.Count
-                    newLoadTestList.Add(LoadTestRecords(i))
-                    Console.WriteLine($"Keeping load test {i} -> {newLoadTestList.Count - 1}: {LoadTestRecords(i).Name}")
+                    newLoadTestList.Add(MOD_LoadTest.LoadTestRecords(i))
+                    Console.WriteLine($"Keeping load test {i} -> {newLoadTestList.Count - 1}: {MOD_LoadTest.LoadTestRecords(i).Name}")
                 Else
                     originalToNewMapping(i) = -1
-                    If LoadTestRecords(i) IsNot Nothing Then
-                        Console.WriteLine($"Deleting load test {i}: {LoadTestRecords(i).Name}")
+                    If MOD_LoadTest.LoadTestRecords(i) IsNot Nothing Then
+                        Console.WriteLine($"Deleting load test {i}: {MOD_LoadTest.LoadTestRecords(i).Name}")
                     End If
                 End If
             Next
 
             If newLoadTestList.Count > 0 Then
-                ReDim LoadTestRecords(newLoadTestList.Count - 1)
+                ReDim MOD_LoadTest.LoadTestRecords(newLoadTestList.Count - 1)
                 For i As Integer = 0 To newLoadTestList.Count - 1
-                    LoadTestRecords(i) = newLoadTestList(i)
+                    MOD_LoadTest.LoadTestRecords(i) = newLoadTestList(i)
                 Next
             Else
                 ' An empty result becomes a zero-length array, not Nothing.
-                ReDim LoadTestRecords(-1)
+                ReDim MOD_LoadTest.LoadTestRecords(-1)
             End If
 
             ' This must run after LoadTestRecords is rebuilt, because it reads each kept test at
@@ -109,7 +109,7 @@ Partial Module MOD_ImportFHWAdatabase
     Private Sub UpdateLoadTestIndexesInDesignSections(designSections As MOD_DesignSection.DesignSection(), indexMapping As Dictionary(Of Integer, Integer))
         Try
             For dsIdx As Integer = 0 To designSections.GetUpperBound(0)
-                Dim ds As DesignSection = designSections(dsIdx)
+                Dim ds As MOD_DesignSection.DesignSection = designSections(dsIdx)
                 Dim numStages As Integer = ds.GetNumberOfStages()
 
                 For stageIdx As Integer = 0 To numStages
@@ -118,7 +118,7 @@ Partial Module MOD_ImportFHWAdatabase
                         Dim newIndex As Integer = indexMapping(originalIndex)
                         If newIndex >= 0 Then
                             ds.Stages(stageIdx).LoadTestIndex = newIndex
-                            Dim newLoadTest As LoadTest = LoadTestRecords(newIndex)
+                            Dim newLoadTest As MOD_LoadTest.LoadTest = MOD_LoadTest.LoadTestRecords(newIndex)
                             Dim P_ult As Double
                             P_ult = newLoadTest.ReturnMaxY(5.0#)
                             ds.Stages(stageIdx).HelicalSettings.Settlement_Ymax = P_ult
@@ -144,25 +144,25 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     Private Sub CleanupLateralLoadTests(indexMapping As Dictionary(Of Integer, Integer))
         Try
-            If LoadTestRecordsLat IsNot Nothing AndAlso LoadTestRecordsLat.Length > 0 Then
-                Dim newLateralLoadTestList As New List(Of LoadTest)
+            If MOD_LoadTest.LoadTestRecordsLat IsNot Nothing AndAlso MOD_LoadTest.LoadTestRecordsLat.Length > 0 Then
+                Dim newLateralLoadTestList As New List(Of MOD_LoadTest.LoadTest)
 
-                For i As Integer = 0 To LoadTestRecordsLat.GetUpperBound(0)
-                    If LoadTestRecordsLat(i) IsNot Nothing AndAlso Not LoadTestRecordsLat(i).Name.ToUpper().Contains("MERGED - DELETED") Then
-                        newLateralLoadTestList.Add(LoadTestRecordsLat(i))
-                        Console.WriteLine($"Keeping lateral load test {i} -> {newLateralLoadTestList.Count - 1}: {LoadTestRecordsLat(i).Name}")
-                    ElseIf LoadTestRecordsLat(i) IsNot Nothing Then
-                        Console.WriteLine($"Deleting lateral load test {i}: {LoadTestRecordsLat(i).Name}")
+                For i As Integer = 0 To MOD_LoadTest.LoadTestRecordsLat.GetUpperBound(0)
+                    If MOD_LoadTest.LoadTestRecordsLat(i) IsNot Nothing AndAlso Not MOD_LoadTest.LoadTestRecordsLat(i).Name.ToUpper().Contains("MERGED - DELETED") Then
+                        newLateralLoadTestList.Add(MOD_LoadTest.LoadTestRecordsLat(i))
+                        Console.WriteLine($"Keeping lateral load test {i} -> {newLateralLoadTestList.Count - 1}: {MOD_LoadTest.LoadTestRecordsLat(i).Name}")
+                    ElseIf MOD_LoadTest.LoadTestRecordsLat(i) IsNot Nothing Then
+                        Console.WriteLine($"Deleting lateral load test {i}: {MOD_LoadTest.LoadTestRecordsLat(i).Name}")
                     End If
                 Next
 
                 If newLateralLoadTestList.Count > 0 Then
-                    ReDim LoadTestRecordsLat(newLateralLoadTestList.Count - 1)
+                    ReDim MOD_LoadTest.LoadTestRecordsLat(newLateralLoadTestList.Count - 1)
                     For i As Integer = 0 To newLateralLoadTestList.Count - 1
-                        LoadTestRecordsLat(i) = newLateralLoadTestList(i)
+                        MOD_LoadTest.LoadTestRecordsLat(i) = newLateralLoadTestList(i)
                     Next
                 Else
-                    ReDim LoadTestRecordsLat(-1)
+                    ReDim MOD_LoadTest.LoadTestRecordsLat(-1)
                 End If
 
                 Console.WriteLine($"Lateral load tests: reduced to {newLateralLoadTestList.Count} records")

@@ -11,7 +11,7 @@ Partial Module MOD_ImportFHWAdatabase
         P3.Borings.Clear()
         ' Index 0 holds a default boring, so imported borings start at index 1. With no usable
         ' exploration, only this entry remains.
-        P3.Borings.Add(New Boring(False))
+        P3.Borings.Add(New BoringHelpers.Boring(False))
 
         ' Group exploration soil layers by exploration ID
         Dim explorationLayerGroups = projectData.ExplorationSoilLayers.
@@ -38,7 +38,7 @@ Partial Module MOD_ImportFHWAdatabase
                 ' Find the FHWA boring for this exploration
                 Dim fhwaBoring = projectData.Borings.FirstOrDefault(Function(b) b.ExplorationName = explorationGroup.Key)
 
-                Dim newBoring As New Boring(False)
+                Dim newBoring As New BoringHelpers.Boring(False)
                 newBoring.Name = explorationGroup.Key
                 ' Only layer 0 is kept as the surface entry, so imported layer bottoms occupy
                 ' index 1 onward. The shift below relies on that.

@@ -522,7 +522,7 @@ Partial Module MOD_ImportFHWAdatabase
     Private Sub CreateDefaultBoring(ByRef P3 As Project3D_Deep, groundElevation As Double)
 
         ' Create a default boring when none exists in FHWA data
-        Dim defaultBoring As New Boring(False)  ' False = don't show add layer form
+        Dim defaultBoring As New BoringHelpers.Boring(False)  ' False = don't show add layer form
         defaultBoring.Name = "Default Boring"
         defaultBoring.X = 0.0  ' Center of pile system
         defaultBoring.Y = 0.0

@@ -23,7 +23,7 @@ Partial Module MOD_ImportFHWAdatabase
             ReDim sptRecord.DP(sptPoints.Count - 1)
 
             For i As Integer = 0 To sptPoints.Count - 1
-                sptRecord.DP(i) = New SPT_Point()
+                sptRecord.DP(i) = New MOD_SPT.SPT_Point()
                 sptRecord.DP(i).Z = sptPoints(i).Depth / 1000 'Convert mm To m
                 sptRecord.DP(i).SPT = sptPoints(i).SPTValue
                 sptRecord.DP(i).RQD = sptPoints(i).RQD
@@ -95,7 +95,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             'Check Empty boring
             If P3.Borings.Count = 1 Then
-                Dim NewBoring As New Boring(False)
+                Dim NewBoring As New BoringHelpers.Boring(False)
                 NewBoring.Name = "B1"
                 ' Layers are also read from index 1, so Ko is set only when a first real layer
                 ' exists.
@@ -125,12 +125,12 @@ Partial Module MOD_ImportFHWAdatabase
                     ' Last index before this pile's sections are appended. With 4 existing entries
                     ' this is 3; adding 2 gives an end index of 5, NbSections 2 and
                     ' iNonHelicalPileSectionIndex 5.
-                    Dim NonHelicalSectionsCountInit = NonHelicalSections.Count - 1
-                    NonHelicalSections.AddRange(newSections)
-                    Dim NonHelicalSectionCountEnd = NonHelicalSections.Count - 1
+                    Dim NonHelicalSectionsCountInit = ModMain.NonHelicalSections.Count - 1
+                    ModMain.NonHelicalSections.AddRange(newSections)
+                    Dim NonHelicalSectionCountEnd = ModMain.NonHelicalSections.Count - 1
 
                     Dim NbSections = NonHelicalSectionCountEnd - NonHelicalSectionsCountInit
-                    Dim iNonHelicalPileSectionIndex = NonHelicalSections.Count - 1
+                    Dim iNonHelicalPileSectionIndex = ModMain.NonHelicalSections.Count - 1
 
                     'Calculate And create pile geometry
                     newPile.MyPile.X = 0
@@ -276,7 +276,7 @@ Partial Module MOD_ImportFHWAdatabase
 
 
                     'Find or create a corresponding design section
-                    If iStageDim > P3.DesignSections.GetUpperBound(0) Then ADD_DesignSection(P3.DesignSections, False)
+                    If iStageDim > P3.DesignSections.GetUpperBound(0) Then MOD_DesignSection.ADD_DesignSection(P3.DesignSections, False)
 
                     Dim CurrentSection = P3.DesignSections(iStageDim)
 
@@ -320,7 +320,7 @@ Partial Module MOD_ImportFHWAdatabase
                         ' stage-0 surface. A surface at -1.5 with a layer top at 0 gives a shift
                         ' of -1.5.
                         Dim dShift = CurrentSection.Stages(0).SurfaceL(0).Y - P3.Borings(CurrentSection.BoringIndex).MyLayers(1).EL
-                        Move_Boring(P3.Borings(CurrentSection.BoringIndex), 0, dShift)
+                        MOD_DesignSection.Move_Boring(P3.Borings(CurrentSection.BoringIndex), 0, dShift)
                     End If
 
                     For Each currentStage In CurrentSection.Stages

@@ -250,14 +250,14 @@ Partial Module MOD_ImportFHWAdatabase
                 Dim loadTestIndex As Integer = -1
 
                 ' Try to find a matching load test
-                If LoadTestRecords IsNot Nothing AndAlso LoadTestRecords.Length > 0 Then
-                    For i = 0 To LoadTestRecords.GetUpperBound(0)
+                If MOD_LoadTest.LoadTestRecords IsNot Nothing AndAlso MOD_LoadTest.LoadTestRecords.Length > 0 Then
+                    For i = 0 To MOD_LoadTest.LoadTestRecords.GetUpperBound(0)
                         ' The first match wins. The name test here is a substring match, so it can
                         ' pick a record that the exact-token rule below would not.
-                        If LoadTestRecords(i) IsNot Nothing AndAlso
-                       (LoadTestRecords(i).PileID = foundation.PileDesignation OrElse
-                        LoadTestRecords(i).PileID = foundation.FoundationKey.ToString() OrElse
-                        LoadTestRecords(i).Name.Contains(foundation.PileDesignation)) Then
+                        If MOD_LoadTest.LoadTestRecords(i) IsNot Nothing AndAlso
+                       (MOD_LoadTest.LoadTestRecords(i).PileID = foundation.PileDesignation OrElse
+                        MOD_LoadTest.LoadTestRecords(i).PileID = foundation.FoundationKey.ToString() OrElse
+                        MOD_LoadTest.LoadTestRecords(i).Name.Contains(foundation.PileDesignation)) Then
                             loadTestIndex = i
                             Exit For
                         End If
@@ -266,8 +266,8 @@ Partial Module MOD_ImportFHWAdatabase
                 ' Set the load test index if found
                 If loadTestIndex >= 0 Then
                     ds.Stages(0).LoadTestIndex = loadTestIndex
-                    ds.Stages(0).Name = $"Test: {LoadTestRecords(loadTestIndex).Name}"
-                    ds.Name = ds.Name + $" - Test: {LoadTestRecords(loadTestIndex).Name}"
+                    ds.Stages(0).Name = $"Test: {MOD_LoadTest.LoadTestRecords(loadTestIndex).Name}"
+                    ds.Name = ds.Name + $" - Test: {MOD_LoadTest.LoadTestRecords(loadTestIndex).Name}"
 
                     ' Turn on settlement analysis for the first stage
                     ds.Stages(0).HelicalSettings.PerformSettlementAnalysis = True
@@ -276,7 +276,7 @@ Partial Module MOD_ImportFHWAdatabase
                     ds.Stages(0).HelicalSettings.MaxDepth = 30.0
                     ds.Stages(0).HelicalSettings.DeltaDepth = 0.25
                     ' This replaces the 5.0 set just above with a value from the record.
-                    ds.Stages(0).HelicalSettings.Settlement_Ymax = LoadTestRecords(loadTestIndex).ReturnMaxY(5)
+                    ds.Stages(0).HelicalSettings.Settlement_Ymax = MOD_LoadTest.LoadTestRecords(loadTestIndex).ReturnMaxY(5)
 
                     Console.WriteLine($"Assigned load test index {loadTestIndex} to design section {ds.Name}")
                 Else
@@ -286,15 +286,15 @@ Partial Module MOD_ImportFHWAdatabase
                 End If
 
                 ' If we have multiple load tests, add stages for the additional tests
-                If LoadTestRecords IsNot Nothing AndAlso LoadTestRecords.Length > 1 Then
+                If MOD_LoadTest.LoadTestRecords IsNot Nothing AndAlso MOD_LoadTest.LoadTestRecords.Length > 1 Then
                     Dim additionalTestIndices As New List(Of Integer)
-                    For i As Integer = 0 To LoadTestRecords.GetUpperBound(0)
+                    For i As Integer = 0 To MOD_LoadTest.LoadTestRecords.GetUpperBound(0)
                         ' The primary record is excluded. When none was found (-1), every match
                         ' becomes an extra stage.
-                        If LoadTestRecords(i) IsNot Nothing AndAlso i <> loadTestIndex AndAlso
-                       (LoadTestRecords(i).PileID = foundation.PileDesignation OrElse
-                        LoadTestRecords(i).PileID = foundation.FoundationKey.ToString() OrElse
-                        IsExactPileMatch(LoadTestRecords(i).Name, foundation.PileDesignation)) Then
+                        If MOD_LoadTest.LoadTestRecords(i) IsNot Nothing AndAlso i <> loadTestIndex AndAlso
+                       (MOD_LoadTest.LoadTestRecords(i).PileID = foundation.PileDesignation OrElse
+                        MOD_LoadTest.LoadTestRecords(i).PileID = foundation.FoundationKey.ToString() OrElse
+                        IsExactPileMatch(MOD_LoadTest.LoadTestRecords(i).Name, foundation.PileDesignation)) Then
                             additionalTestIndices.Add(i)
                         End If
                     Next
@@ -304,7 +304,7 @@ Partial Module MOD_ImportFHWAdatabase
                         Dim i As Integer = s + 1
                         ds.AddStage(ds.Stages, i)
                         ds.Stages(i).LoadTestIndex = additionalTestIndices(s)
-                        ds.Stages(i).Name = $"Test: {LoadTestRecords(additionalTestIndices(s)).Name}"
+                        ds.Stages(i).Name = $"Test: {MOD_LoadTest.LoadTestRecords(additionalTestIndices(s)).Name}"
 
                         ' Turn on settlement analysis for this stage
                         ds.Stages(i).HelicalSettings.PerformSettlementAnalysis = True
@@ -322,8 +322,8 @@ Partial Module MOD_ImportFHWAdatabase
                     ' GetNumberOfStages is used as the last stage index here, since the loop is
                     ' inclusive. Stages with index -1 or out of range keep their loads.
                     For i As Integer = 0 To ds.GetNumberOfStages
-                        If ds.Stages(i).LoadTestIndex >= 0 AndAlso ds.Stages(i).LoadTestIndex <= LoadTestRecords.GetUpperBound(0) Then
-                            If LoadTestRecords(ds.Stages(i).LoadTestIndex).IsTensionTest Then
+                        If ds.Stages(i).LoadTestIndex >= 0 AndAlso ds.Stages(i).LoadTestIndex <= MOD_LoadTest.LoadTestRecords.GetUpperBound(0) Then
+                            If MOD_LoadTest.LoadTestRecords(ds.Stages(i).LoadTestIndex).IsTensionTest Then
                                 ' Tension tests get FZ -1 and compression tests +1.
                                 ds.Supports(0).MyLoads.MyLoads(0).VAL(i).FZ = -1.0
                             Else
@@ -336,14 +336,14 @@ Partial Module MOD_ImportFHWAdatabase
                 'Check for lateral load test 
 
                 'Lateral Load Tests
-                If LoadTestRecordsLat IsNot Nothing AndAlso LoadTestRecordsLat.Length > 0 Then
+                If MOD_LoadTest.LoadTestRecordsLat IsNot Nothing AndAlso MOD_LoadTest.LoadTestRecordsLat.Length > 0 Then
                     Dim latTestIndices As New List(Of Integer)
 
-                    For i As Integer = 0 To LoadTestRecordsLat.GetUpperBound(0)
-                        If LoadTestRecordsLat(i) IsNot Nothing AndAlso
-                       (LoadTestRecordsLat(i).PileID = foundation.PileDesignation OrElse
-                        LoadTestRecordsLat(i).PileID = foundation.FoundationKey.ToString() OrElse
-                        IsExactPileMatch(LoadTestRecordsLat(i).Name, foundation.PileDesignation)) Then
+                    For i As Integer = 0 To MOD_LoadTest.LoadTestRecordsLat.GetUpperBound(0)
+                        If MOD_LoadTest.LoadTestRecordsLat(i) IsNot Nothing AndAlso
+                       (MOD_LoadTest.LoadTestRecordsLat(i).PileID = foundation.PileDesignation OrElse
+                        MOD_LoadTest.LoadTestRecordsLat(i).PileID = foundation.FoundationKey.ToString() OrElse
+                        IsExactPileMatch(MOD_LoadTest.LoadTestRecordsLat(i).Name, foundation.PileDesignation)) Then
                             latTestIndices.Add(i)
                         End If
                     Next
@@ -364,7 +364,7 @@ Partial Module MOD_ImportFHWAdatabase
 
                             ' Set lateral load test index
                             ds.Stages(newStageIndex).LateralLoadIndex = latTestIndices(l)
-                            ds.Stages(newStageIndex).Name = $"Lat Test: {LoadTestRecordsLat(latTestIndices(l)).Name}"
+                            ds.Stages(newStageIndex).Name = $"Lat Test: {MOD_LoadTest.LoadTestRecordsLat(latTestIndices(l)).Name}"
 
                             Console.WriteLine($"Added lateral load test index {latTestIndices(l)} to stage {newStageIndex}")
                         Next
@@ -398,7 +398,7 @@ Partial Module MOD_ImportFHWAdatabase
         Try
 
             ' First try to match by name
-            Dim boringIndex As Integer = Boring.ReturnIndexFromName(borings, foundation.PileDesignation)
+            Dim boringIndex As Integer = BoringHelpers.Boring.ReturnIndexFromName(borings, foundation.PileDesignation)
             ' Only indices from 1 up are returned. A name match at index 0 is treated as no match
             ' and falls through to the coordinate search.
             If boringIndex > 0 Then

@@ -85,7 +85,7 @@ Partial Module MOD_ImportFHWAdatabase
         ' Note: borings list should already include both actual borings AND CPT-converted borings
         If assignment.ExplorationType = "BOR" OrElse String.IsNullOrEmpty(assignment.ExplorationType) Then
             ' Index 0 is the "No boring" entry, so only a value above 0 counts as a match.
-            assignment.BoringIndex = Boring.ReturnIndexFromName(borings, assignment.ExplorationName)
+            assignment.BoringIndex = BoringHelpers.Boring.ReturnIndexFromName(borings, assignment.ExplorationName)
             If assignment.BoringIndex > 0 Then
                 Console.WriteLine($"Matched boring: {assignment.ExplorationName} -> index {assignment.BoringIndex}")
             End If
@@ -199,7 +199,7 @@ Partial Module MOD_ImportFHWAdatabase
             ds.CPTindex = assignment.CPTIndex
 
             ' Check if the corresponding boring should be removed
-            Dim borIndexFromName As List(Of Integer) = Boring.ReturnIndexFromNameMatch(borings, cptLogs(ds.CPTindex).Name)
+            Dim borIndexFromName As List(Of Integer) = BoringHelpers.Boring.ReturnIndexFromNameMatch(borings, cptLogs(ds.CPTindex).Name)
 
             If borIndexFromName IsNot Nothing AndAlso borIndexFromName.Count > 0 Then
                 Dim borIndex As Integer = borIndexFromName(borIndexFromName.Count - 1)
@@ -305,45 +305,45 @@ Partial Module MOD_ImportFHWAdatabase
             End If
 
             ' Find existing concrete with matching strength
-            For i As Integer = 0 To Concrete.GetUpperBound(0)
+            For i As Integer = 0 To ModMain.Concrete.GetUpperBound(0)
                 ' An existing concrete within 1.0 of fc is reused, and the first such entry is
                 ' returned.
-                If Math.Abs(Concrete(i).Fc - fc) < 1.0 Then
+                If Math.Abs(ModMain.Concrete(i).Fc - fc) < 1.0 Then
                     Return i
                 End If
             Next
 
             ' Create new concrete material if not found
             iConc += 1
-            If iConc > Concrete.GetUpperBound(0) Then
-                ReDim Preserve Concrete(Concrete.GetUpperBound(0) + 1)
-                Copy_Material(Concrete(Concrete.GetUpperBound(0) - 1), Concrete(Concrete.GetUpperBound(0)))
-                iConc = Concrete.GetUpperBound(0)
+            If iConc > ModMain.Concrete.GetUpperBound(0) Then
+                ReDim Preserve ModMain.Concrete(ModMain.Concrete.GetUpperBound(0) + 1)
+                Copy_Material(ModMain.Concrete(ModMain.Concrete.GetUpperBound(0) - 1), ModMain.Concrete(ModMain.Concrete.GetUpperBound(0)))
+                iConc = ModMain.Concrete.GetUpperBound(0)
             End If
 
             ' The name is rounded fc. For example, 28 gives "C28" and 4.0 gives "C4".
-            Concrete(iConc).Name = $"C{fc:F0}"
-            Concrete(iConc).Fc = fc
+            ModMain.Concrete(iConc).Name = $"C{fc:F0}"
+            ModMain.Concrete(iConc).Fc = fc
 
             ' Use modulus if available
             If foundation.SectionProperties IsNot Nothing AndAlso foundation.SectionProperties.ContainsKey("ConcreteModulus") Then
                 Dim modulus = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(CDbl(foundation.SectionProperties("ConcreteModulus")), "tbl_DescriptionDrilledShaft", "dbl_ConcreteModulus")
 
                 If modulus.HasValue AndAlso modulus.Value > 0 Then
-                    Concrete(iConc).E = modulus.Value
+                    ModMain.Concrete(iConc).E = modulus.Value
                 Else
                     ' Estimate from strength. For example, fc = 28 gives 4700 × 5.29 ≈ 24870.
-                    Concrete(iConc).E = 4700 * Math.Sqrt(fc) ' Estimate
+                    ModMain.Concrete(iConc).E = 4700 * Math.Sqrt(fc) ' Estimate
                 End If
             Else
-                Concrete(iConc).E = 4700 * Math.Sqrt(fc) ' Estimate
+                ModMain.Concrete(iConc).E = 4700 * Math.Sqrt(fc) ' Estimate
             End If
 
             ' Set other properties
-            Concrete(iConc).FcTP = 10.0 ' Default tensile strength
-            Concrete(iConc).g = 24.0 ' Default unit weight
-            Concrete(iConc).v = 0.2 ' Default Poisson's ratio
-            Concrete(iConc).eru = 0.003 ' Default ultimate strain
+            ModMain.Concrete(iConc).FcTP = 10.0 ' Default tensile strength
+            ModMain.Concrete(iConc).g = 24.0 ' Default unit weight
+            ModMain.Concrete(iConc).v = 0.2 ' Default Poisson's ratio
+            ModMain.Concrete(iConc).eru = 0.003 ' Default ultimate strain
 
             Return iConc
 
@@ -359,8 +359,8 @@ Partial Module MOD_ImportFHWAdatabase
             Dim myBeam As New SteelBeam
 
             ' Fy and E start from Steel(0). Database or FHWA values overwrite them below.
-            myBeam.Fy = Steel(0).Fb
-            myBeam.E = Steel(0).E
+            myBeam.Fy = ModMain.Steel(0).Fb
+            myBeam.E = ModMain.Steel(0).E
             myBeam.Type = stType.normHPiles
 
             ' Try to find existing H-pile in database first

@@ -135,7 +135,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Import load tests from FHWA data with improved characteristic handling
     ''' </summary>
     Private Sub ImportLoadTestsFromFHWA(projectData As FHWAProjectData, ByRef P3 As Project3D_Deep, retriever As FHWADataRetriever)
-        Dim loadTests As New List(Of LoadTest)
+        Dim loadTests As New List(Of MOD_LoadTest.LoadTest)
 
         ' Import individual load tests
         For Each lt As FHWALoadTest In projectData.LoadTests
@@ -143,7 +143,7 @@ Partial Module MOD_ImportFHWAdatabase
             ' imported.
             Try
                 ' Create DeepFND load test
-                Dim deepfndLoadTest As New LoadTest()
+                Dim deepfndLoadTest As New MOD_LoadTest.LoadTest()
 
                 ' Find associated foundation for naming and reference
                 Dim associatedFoundation As FHWAFoundation = projectData.DeepFoundations.FirstOrDefault(
@@ -229,20 +229,20 @@ Partial Module MOD_ImportFHWAdatabase
         Next
 
         ' Separate axial and lateral load tests and create final arrays
-        Dim axialLoadTests As List(Of LoadTest) = loadTests.Where(Function(lt) Not lt.IsLateralLoadTest).ToList()
-        Dim lateralLoadTests As List(Of LoadTest) = loadTests.Where(Function(lt) lt.IsLateralLoadTest).ToList()
+        Dim axialLoadTests As List(Of MOD_LoadTest.LoadTest) = loadTests.Where(Function(lt) Not lt.IsLateralLoadTest).ToList()
+        Dim lateralLoadTests As List(Of MOD_LoadTest.LoadTest) = loadTests.Where(Function(lt) lt.IsLateralLoadTest).ToList()
 
         ' Create the load test arrays
         If axialLoadTests.Count > 0 Then
             ' LoadTestRecords is only replaced when there are axial tests. Otherwise the previous
             ' array stays as it was.
-            ReDim LoadTestRecords(axialLoadTests.Count - 1)
+            ReDim MOD_LoadTest.LoadTestRecords(axialLoadTests.Count - 1)
             For i As Integer = 0 To axialLoadTests.Count - 1
-                LoadTestRecords(i) = axialLoadTests(i)
+                MOD_LoadTest.LoadTestRecords(i) = axialLoadTests(i)
                 ' This overwrites the direction parsed from LoadDirection with one derived from
                 ' the curve. IsTensionTest is only ever set to True here, never cleared.
-                LoadTestRecords(i).LoadType = LoadTestRecords(i).GetLoadTypeFromDisplacementSum
-                If LoadTestRecords(i).LoadType = 2 Then LoadTestRecords(i).IsTensionTest = True ' 2 = Tension
+                MOD_LoadTest.LoadTestRecords(i).LoadType = MOD_LoadTest.LoadTestRecords(i).GetLoadTypeFromDisplacementSum
+                If MOD_LoadTest.LoadTestRecords(i).LoadType = 2 Then MOD_LoadTest.LoadTestRecords(i).IsTensionTest = True ' 2 = Tension
             Next
             Console.WriteLine($"Created {axialLoadTests.Count} axial load test records with proper units (kN, cm)")
         End If
@@ -250,10 +250,10 @@ Partial Module MOD_ImportFHWAdatabase
         If lateralLoadTests.Count > 0 Then
             ' As with the axial records, LoadTestRecordsLat is only replaced when lateral tests
             ' exist.
-            ReDim LoadTestRecordsLat(lateralLoadTests.Count - 1)
+            ReDim MOD_LoadTest.LoadTestRecordsLat(lateralLoadTests.Count - 1)
             For i As Integer = 0 To lateralLoadTests.Count - 1
-                LoadTestRecordsLat(i) = lateralLoadTests(i)
-                LoadTestRecordsLat(i).IsLateralLoadTest = True
+                MOD_LoadTest.LoadTestRecordsLat(i) = lateralLoadTests(i)
+                MOD_LoadTest.LoadTestRecordsLat(i).IsLateralLoadTest = True
             Next
             Console.WriteLine($"Created {lateralLoadTests.Count} lateral load test records with proper units (kN, cm)")
         End If
@@ -271,11 +271,11 @@ Partial Module MOD_ImportFHWAdatabase
             Dim renamedCount As Integer = 0
 
             ' Group load tests by base name (without sequence numbers)
-            Dim testGroups As New Dictionary(Of String, List(Of LoadTest))(StringComparer.OrdinalIgnoreCase)
+            Dim testGroups As New Dictionary(Of String, List(Of MOD_LoadTest.LoadTest))(StringComparer.OrdinalIgnoreCase)
 
             ' Grouping ignores case. "Static" and "static-2" land in one group, and the key keeps
             ' the spelling of the first name seen.
-            For Each lt As LoadTest In L
+            For Each lt As MOD_LoadTest.LoadTest In L
                 ' Null entries are skipped and never renamed.
                 If lt Is Nothing Then Continue For
 
@@ -283,19 +283,19 @@ Partial Module MOD_ImportFHWAdatabase
 
                 ' Add to appropriate group
                 If Not testGroups.ContainsKey(baseName) Then
-                    testGroups(baseName) = New List(Of LoadTest)()
+                    testGroups(baseName) = New List(Of MOD_LoadTest.LoadTest)()
                 End If
                 testGroups(baseName).Add(lt)
             Next
 
             ' Process each group and assign clean names
-            For Each kvp As KeyValuePair(Of String, List(Of LoadTest)) In testGroups
+            For Each kvp As KeyValuePair(Of String, List(Of MOD_LoadTest.LoadTest)) In testGroups
                 Dim baseName As String = kvp.Key
-                Dim tests As List(Of LoadTest) = kvp.Value
+                Dim tests As List(Of MOD_LoadTest.LoadTest) = kvp.Value
 
                 If tests.Count = 1 Then
                     ' Single test - use clean name without sequence number
-                    Dim singleTest As LoadTest = tests(0)
+                    Dim singleTest As MOD_LoadTest.LoadTest = tests(0)
                     If singleTest.Name <> baseName Then
                         singleTest.Name = baseName
                         renamedCount += 1
@@ -303,7 +303,7 @@ Partial Module MOD_ImportFHWAdatabase
                 ElseIf tests.Count > 1 Then
                     ' Multiple tests with same base name - add sequence numbers
                     For i As Integer = 0 To tests.Count - 1
-                        Dim lt As LoadTest = tests(i)
+                        Dim lt As MOD_LoadTest.LoadTest = tests(i)
                         Dim newName As String
 
                         ' Order within a group follows array order. Three tests based on "Pile A"
@@ -392,7 +392,7 @@ Partial Module MOD_ImportFHWAdatabase
         For i As Integer = P3.DesignSections.GetUpperBound(0) To 0 Step -1
             ' Each design section is handled on its own. Merged records stay in place as markers
             ' until CleanupMergedLoadTests runs after the loop.
-            Dim DS As DesignSection = P3.DesignSections(i)
+            Dim DS As MOD_DesignSection.DesignSection = P3.DesignSections(i)
             Dim loadTestIndices As New List(Of Integer)
 
             ' Collect all unique load test indices used in this design section
@@ -421,11 +421,11 @@ Partial Module MOD_ImportFHWAdatabase
                     For j As Integer = 1 To loadTestIndices.Count - 1
                         ' Records are blanked and renamed instead of removed. Removing them now
                         ' would shift the indices still held by stages in other design sections.
-                        If LoadTestRecords(loadTestIndices(j)) IsNot Nothing Then
+                        If MOD_LoadTest.LoadTestRecords(loadTestIndices(j)) IsNot Nothing Then
                             ' Mark the load test for deletion (don't remove from array yet)
-                            LoadTestRecords(loadTestIndices(j)).PY.P = Nothing
-                            LoadTestRecords(loadTestIndices(j)).PY.y = Nothing
-                            LoadTestRecords(loadTestIndices(j)).Name = "MERGED - DELETED"
+                            MOD_LoadTest.LoadTestRecords(loadTestIndices(j)).PY.P = Nothing
+                            MOD_LoadTest.LoadTestRecords(loadTestIndices(j)).PY.y = Nothing
+                            MOD_LoadTest.LoadTestRecords(loadTestIndices(j)).Name = "MERGED - DELETED"
                         End If
                     Next
 
@@ -434,7 +434,7 @@ Partial Module MOD_ImportFHWAdatabase
                         ' Stages are deleted from the highest index down, so each deletion does
                         ' not move stages still to be checked. Stage 0 is never deleted.
                         If DS.Stages(stageIndex).LoadTestIndex >= 0 AndAlso
-                      LoadTestRecords(DS.Stages(stageIndex).LoadTestIndex).Name = "MERGED - DELETED" Then
+                      MOD_LoadTest.LoadTestRecords(DS.Stages(stageIndex).LoadTestIndex).Name = "MERGED - DELETED" Then
                             DS.DeleteStage(DS.Stages, stageIndex)
                         End If
                     Next
@@ -452,7 +452,7 @@ Partial Module MOD_ImportFHWAdatabase
     Private Function MergeContinuationLoadTests(ld As List(Of Integer)) As Boolean
         Try
             ' ld(0) is the lowest index, because the caller sorted the list.
-            Dim primaryTest As LoadTest = LoadTestRecords(ld(0))
+            Dim primaryTest As MOD_LoadTest.LoadTest = MOD_LoadTest.LoadTestRecords(ld(0))
             If primaryTest Is Nothing OrElse primaryTest.PY.P Is Nothing OrElse primaryTest.PY.P.Length = 0 Then
                 Return False
             End If
@@ -463,7 +463,7 @@ Partial Module MOD_ImportFHWAdatabase
             ' Process each continuation test
             For i As Integer = 1 To ld.Count - 1
                 Dim continuationIndex As Integer = ld(i)
-                Dim continuationTest As LoadTest = LoadTestRecords(continuationIndex)
+                Dim continuationTest As MOD_LoadTest.LoadTest = MOD_LoadTest.LoadTestRecords(continuationIndex)
 
                 If continuationTest Is Nothing OrElse continuationTest.PY.P Is Nothing OrElse continuationTest.PY.P.Length = 0 Then
                     Continue For

@@ -16,7 +16,7 @@ Partial Module MOD_ImportFHWAdatabase
         If P3.GeneralInfo.UnitSystem <> 2 Then
             ' Conversion runs only when the project is not already in unit system 2, so every
             ' later FHWA value is read against metres.
-            ModifyUnitsNew(P3.GeneralInfo.UnitSystem - 1, 1, UnitConvert, True, P3.DesignSections, False)
+            ModMain.ModifyUnitsNew(P3.GeneralInfo.UnitSystem - 1, 1, UnitConvert, True, P3.DesignSections, False)
         End If
         ' Must run before the boring import, which reads GroundWaterLevel. After this call the
         ' level always has a value, so the 3.0 default in the boring import is used only when the
@@ -24,9 +24,9 @@ Partial Module MOD_ImportFHWAdatabase
         GuessMissingWater(retriever, projectData)
 
         ' Clear data stores for fresh import
-        LoadTestRecords = Nothing
-        LoadTestRecordsLat = Nothing
-        NonHelicalSections.Clear() ' Prepare global list to import non-helical sections (piles)
+        MOD_LoadTest.LoadTestRecords = Nothing
+        MOD_LoadTest.LoadTestRecordsLat = Nothing
+        ModMain.NonHelicalSections.Clear() ' Prepare global list to import non-helical sections (piles)
 
         ' Import project information and boring data
         SetProjectInfoFromFHWA(projectData.ProjectInfo, P3.GeneralInfo)
@@ -83,7 +83,7 @@ Partial Module MOD_ImportFHWAdatabase
         CleanUpSoils(P3)
         CleanUpNonHelicalSectionNames()
         LightenDarkSoilColors(P3)
-        CleanUpLoadTestNamesWithDefaults(LoadTestRecords)
+        CleanUpLoadTestNamesWithDefaults(MOD_LoadTest.LoadTestRecords)
         ' Merging runs after load-test names get defaults, so unnamed tests are not left blank.
         MergeLoadTests(P3)
         If Not SkipOptimization Then ' this is a global flag sent by calling subroutines. Make sure that this is set when importing into deepfnd. 
@@ -127,10 +127,10 @@ Partial Module MOD_ImportFHWAdatabase
         If Not projectInfo.Latitude Is Nothing Then
             ' This writes to Project3D.MapRef, not to MyI. If parsing fails, TryParse stores 0
             ' there.
-            Double.TryParse(projectInfo.Latitude.ToString, Project3D.MapRef.RefLatitude)
+            Double.TryParse(projectInfo.Latitude.ToString, MOD_3D_Project.Project3D.MapRef.RefLatitude)
         End If
         If Not projectInfo.Longitude Is Nothing Then
-            Double.TryParse(projectInfo.Longitude.ToString, Project3D.MapRef.RefLongitude)
+            Double.TryParse(projectInfo.Longitude.ToString, MOD_3D_Project.Project3D.MapRef.RefLongitude)
         End If
 
         ' Ensure string properties are not Nothing
@@ -429,7 +429,7 @@ Partial Module MOD_ImportFHWAdatabase
         Next
 
         For i = 1 To P3.Borings.Count - 1
-            Dim boring As Boring = P3.Borings(i)
+            Dim boring As BoringHelpers.Boring = P3.Borings(i)
             ' Layer 0 is a placeholder. Every boring ends up with at least a layer 1 at the boring
             ' top Z, using soil 1.
             If boring.MyLayers.Count = 0 Then

@@ -82,11 +82,11 @@ Module MOD_NewDrawingFunctions
             End If
             If .DeepFNDanalysisMode = 1 Then
                 Try
-                    For Each myF As Footing In .Footings
+                    For Each myF As MOD_Footings.Footing In .Footings
                         If myF.DetectPath.IsSelected = True Then
                             g.DrawPath(myP, myF.DetectPath.GRP)
                         End If
-                        For Each myFP As FootingPile In myF.Piles
+                        For Each myFP As MOD_Footings.FootingPile In myF.Piles
                             If myFP.MyPile.MyPile.DetectPath.IsSelected = True Then
                                 g.DrawPath(myP, myFP.MyPile.MyPile.DetectPath.GRP)
                             End If
@@ -177,7 +177,7 @@ Module MOD_NewDrawingFunctions
             Next i
         Catch ex As Exception
         End Try
-        For Each myF As Footing In DS.Footings
+        For Each myF As MOD_Footings.Footing In DS.Footings
             ' Each footing has its own Try, so a failing footing does not stop the others.
             Try
                 If myF.DetectPath Is Nothing Then myF.DetectPath = New MOD_NewDrawingFunctions.DetectionPath(nDES, 0, 0, 0)

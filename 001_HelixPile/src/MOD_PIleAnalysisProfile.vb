@@ -14,7 +14,7 @@ Module MOD_PIleAnalysisProfile
         ''' the object it held before is left untouched.
         ''' </summary>
         Sub Copy(ByRef P As PileAnalysisProfile)
-            P = New PileAnalysisProfile(GeneralInfo)
+            P = New PileAnalysisProfile(MOD_3D_Project.GeneralInfo)
             P.Name = Name
             ' The install types are copied as values, so changing the copy's list never changes
             ' this profile's list.
@@ -103,7 +103,7 @@ Module MOD_PIleAnalysisProfile
         ''' profile lists the type.
         ''' </summary>
         Shared Function ReturnApplicableAnalysisProfile(ByRef MyInstallPileType As Integer, ByRef P As List(Of PileAnalysisProfile)) As PileAnalysisProfile
-            Dim MyP As New PileAnalysisProfile(GeneralInfo)
+            Dim MyP As New PileAnalysisProfile(MOD_3D_Project.GeneralInfo)
             For i = 0 To P.Count - 1
                 If P(i).PileInstallMethods.Contains(MyInstallPileType) Then
                     P(i).Copy(MyP)
@@ -164,7 +164,7 @@ Module MOD_PIleAnalysisProfile
             For Each xL1 As Xml.XmlNode In xL.ChildNodes
                 Select Case xL1.LocalName
                     Case Is = "PileAnalysisProfile"
-                        Dim PAP = New PileAnalysisProfile(GeneralInfo)
+                        Dim PAP = New PileAnalysisProfile(MOD_3D_Project.GeneralInfo)
                         PAP.ReadFromXML(xL1)
                         P.Add(PAP)
                 End Select

@@ -577,7 +577,7 @@ Partial Module MOD_PileClass
 
 
             ' Moments are formatted with the moment rounding and moment unit.
-            Call Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, System.Drawing.Pens.Black, Offset, Pline, PlineBot, GeneralInfo().RoundM, Project3D.GeneralInfo.UnitM, False)
+            Call Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, System.Drawing.Pens.Black, Offset, Pline, PlineBot, MOD_3D_Project.GeneralInfo().RoundM, MOD_3D_Project.Project3D.GeneralInfo.UnitM, False)
 L0:
         End Sub
         ''' <summary>
@@ -623,7 +623,7 @@ L0:
             End Select
 
 
-            Call Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, Pline, PlineBot, GeneralInfo().RoundM, Project3D.GeneralInfo.UnitM, False)
+            Call Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, Pline, PlineBot, MOD_3D_Project.GeneralInfo().RoundM, MOD_3D_Project.Project3D.GeneralInfo.UnitM, False)
             'Mi tocca fare questa forzatura per inversione...
             Select Case OptAxisType
                 Case 0
@@ -653,7 +653,7 @@ L0:
 
 
             ' Unlike the first pass, this call passes two extra flags to Draw_Along_Points.
-            Call Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, Pline, PlineBot, GeneralInfo().RoundM, Project3D.GeneralInfo.UnitM, False, True, False)
+            Call Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, Pline, PlineBot, MOD_3D_Project.GeneralInfo().RoundM, MOD_3D_Project.Project3D.GeneralInfo.UnitM, False, True, False)
 L0:
         End Sub
         ''' <summary>
@@ -714,7 +714,7 @@ L0:
 
 
             ' Shears are formatted with the force rounding and force unit, not the moment ones.
-            Call Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, System.Drawing.Pens.Black, Offset, Pline, PlineBot, GeneralInfo().RoundF, Project3D.GeneralInfo.UnitF, False)
+            Call Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, System.Drawing.Pens.Black, Offset, Pline, PlineBot, MOD_3D_Project.GeneralInfo().RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False)
 L0:
         End Sub
 

@@ -46,7 +46,7 @@ Partial Module MOD_PileClass
 
             ' This first pass gets the negated values, so it lands on the side opposite the second
             ' pass.
-            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, VAL1, VAL2, GeneralInfo().RoundF, Project3D.GeneralInfo.UnitF, False, True, False)
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False, True, False)
 
             Select Case OptAxisType
                 Case 0
@@ -68,7 +68,7 @@ Partial Module MOD_PileClass
                     Next
             End Select
 
-            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, VAL1, VAL2, GeneralInfo().RoundF, Project3D.GeneralInfo.UnitF, False, True, False)
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, MyPen, Offset, VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False, True, False)
 
 Err_:
         End Sub
@@ -104,7 +104,7 @@ Err_:
                     Next
             End Select
 
-            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, GeneralInfo().RoundF, Project3D.GeneralInfo.UnitF, False, True)
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False, True)
 Err_:
         End Sub
 
@@ -127,14 +127,14 @@ Err_:
                     VAL2(j) = W.PYpileRES(j).Pcap
                 Next
                 mypenCap = New Pen(Color.Red, 2)
-                Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, Brushes.Orange, mypenCap, Offset, VAL1, VAL2, GeneralInfo().RoundF, Project3D.GeneralInfo.UnitF, False, True)
+                Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, Brushes.Orange, mypenCap, Offset, VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False, True)
             End If
             For j = 0 To Max
                 ' The top and bottom values at each station let the outline step when they differ.
                 VAL1(j) = W.PYpileRES(j).Paxial
                 VAL2(j) = W.PYpileRES(j).PaxialBot
             Next
-            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, GeneralInfo().RoundF, Project3D.GeneralInfo.UnitF, False, True)
+            Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False, True)
             '--------------------------------------------------------------------
 Err_:
         End Sub
@@ -171,7 +171,7 @@ Err_:
 
             ' The _Perp variant shifts displacements along screen X only, not at a right angle to
             ' the pile.
-            Draw_Along_Points_Perp(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, GeneralInfo().RoundDX, Project3D.GeneralInfo.UnitD, False, True)
+            Draw_Along_Points_Perp(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundDX, MOD_3D_Project.Project3D.GeneralInfo.UnitD, False, True)
             '--------------------------------------------------------------------
 Err_:
         End Sub
@@ -195,7 +195,7 @@ Err_:
 
             ' The settlement is laid off horizontally, like the lateral displacements, and uses
             ' the same displacement rounding and unit.
-            Draw_Along_Points_Perp(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, GeneralInfo().RoundDX, Project3D.GeneralInfo.UnitD, False, True)
+            Draw_Along_Points_Perp(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset, VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundDX, MOD_3D_Project.Project3D.GeneralInfo.UnitD, False, True)
             '--------------------------------------------------------------------
 Err_:
         End Sub
@@ -257,7 +257,7 @@ Err_:
 
             ' The count comes from tf_shaft, and every station uses one value for both arrays.
             Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, DrawResultsSettings(44).MyPen, Offset,
-                              VAL1, VAL2, GeneralInfo().RoundF, Project3D.GeneralInfo.UnitS, False, True)
+                              VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitS, False, True)
             '--------------------------------------------------------------------
 Err_:
         End Sub
@@ -281,7 +281,7 @@ Err_:
             Next
 
             Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, DrawResultsSettings(48).MyPen, Offset,
-                              VAL1, VAL2, GeneralInfo().RoundF, Project3D.GeneralInfo.UnitS, False, True)
+                              VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitS, False, True)
             '--------------------------------------------------------------------
 Err_:
         End Sub
@@ -305,7 +305,7 @@ Err_:
             Next
 
             Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Blue, Offset,
-                              VAL1, VAL2, GeneralInfo().RoundF, Project3D.GeneralInfo.UnitF, False, True)
+                              VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False, True)
             '--------------------------------------------------------------------
 Err_:
         End Sub
@@ -342,7 +342,7 @@ Err_:
                     Next
             End Select
             Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset,
-                              VAL1, VAL2, GeneralInfo().RoundF, Project3D.GeneralInfo.UnitF, False, True)
+                              VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False, True)
             '--------------------------------------------------------------------
 Err_:
         End Sub
@@ -380,7 +380,7 @@ Err_:
                     Next
             End Select
             Draw_Along_Points(g, W, MyG, SCLDraw, Xo, Yo, MyFillBrush, Pens.Black, Offset,
-                              VAL1, VAL2, GeneralInfo().RoundF, Project3D.GeneralInfo.UnitF, False, True)
+                              VAL1, VAL2, MOD_3D_Project.GeneralInfo().RoundF, MOD_3D_Project.Project3D.GeneralInfo.UnitF, False, True)
             '--------------------------------------------------------------------
 Err_:
         End Sub

@@ -23,7 +23,7 @@ Partial Module MOD_PileClass
             ih = MyPile.Index
 
 
-            Dim myanchor As Helical_Anchor = HelicalAnchors(ih)
+            Dim myanchor As Helical_Anchor = ModMain.HelicalAnchors(ih)
             ' zc is passed by value, so shifting it by the pile's Z does not change the caller's
             ' value.
             zc = zc + MyPile.Z
@@ -32,12 +32,12 @@ Partial Module MOD_PileClass
             ' draw the circular section
             Select Case myanchor.SectionType
                 Case 0 'pipe
-                    graphicObjects.Add(FunDrawPipe(myanchor.Dp * GeneralInfo.ConvDX, myanchor.Tp * GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, 0, Lfree() + Lfix(), wireOffset))
+                    graphicObjects.Add(FunDrawPipe(myanchor.Dp * MOD_3D_Project.GeneralInfo.ConvDX, myanchor.Tp * MOD_3D_Project.GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, 0, Lfree() + Lfix(), wireOffset))
                 Case 2 ' equal leg angle
 
-                    graphicObjects.Add(FunDrawRec(myanchor.Dp * GeneralInfo.ConvDX, myanchor.Tp * GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, 0, Lfree() + Lfix(), wireOffset))
+                    graphicObjects.Add(FunDrawRec(myanchor.Dp * MOD_3D_Project.GeneralInfo.ConvDX, myanchor.Tp * MOD_3D_Project.GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, 0, Lfree() + Lfix(), wireOffset))
                 Case 1 ' Hp section
-                    graphicObjects.Add(FunDrawRec(myanchor.Dp * GeneralInfo.ConvDX, myanchor.Dp * GeneralInfo.ConvDX / 2.02, Color.Gray, xc, yc, zc, 0, Lfree() + Lfix(), wireOffset))
+                    graphicObjects.Add(FunDrawRec(myanchor.Dp * MOD_3D_Project.GeneralInfo.ConvDX, myanchor.Dp * MOD_3D_Project.GeneralInfo.ConvDX / 2.02, Color.Gray, xc, yc, zc, 0, Lfree() + Lfix(), wireOffset))
             End Select
 
             'helical shaft grout
@@ -48,7 +48,7 @@ Partial Module MOD_PileClass
                 ' Grout runs from the end of the free length to ShaftGrout_Offset above the tip.
                 Dim zhfin As Double = Lfree() + Lfix() - MyPile.ShaftGrout_Offset
                 'draw grout
-                graphicObjects.Add(FunDrawPipe(MyPile.ShaftGroutDiameter * GeneralInfo.ConvDX, MyPile.ShaftGroutDiameter / 2.02 * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, zhin, zhfin, wireOffset))
+                graphicObjects.Add(FunDrawPipe(MyPile.ShaftGroutDiameter * MOD_3D_Project.GeneralInfo.ConvDX, MyPile.ShaftGroutDiameter / 2.02 * MOD_3D_Project.GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, zhin, zhfin, wireOffset))
 
 
             End If
@@ -59,7 +59,7 @@ Partial Module MOD_PileClass
                 'draw external pipe
                 Dim ze = MyPile.Lexternal
                 'external pipe
-                graphicObjects.Add(FunDrawPipe(myanchor.ExternalPipe.Dp * GeneralInfo.ConvDX, myanchor.ExternalPipe.Tp * GeneralInfo.ConvDX, Color.DarkGray, xc, yc, zc, 0, ze, wireOffset))
+                graphicObjects.Add(FunDrawPipe(myanchor.ExternalPipe.Dp * MOD_3D_Project.GeneralInfo.ConvDX, myanchor.ExternalPipe.Tp * MOD_3D_Project.GeneralInfo.ConvDX, Color.DarkGray, xc, yc, zc, 0, ze, wireOffset))
             End If
 
             'External Grouted
@@ -69,7 +69,7 @@ Partial Module MOD_PileClass
 
                 ' A wall thickness of half the diameter fills the ring to the centre, so the
                 ' concrete is drawn as a solid cylinder.
-                graphicObjects.Add(FunDrawPipe(myanchor.RC.H * GeneralInfo.ConvDX, myanchor.RC.H * 0.5 * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, 0, ze, wireOffset))
+                graphicObjects.Add(FunDrawPipe(myanchor.RC.H * MOD_3D_Project.GeneralInfo.ConvDX, myanchor.RC.H * 0.5 * MOD_3D_Project.GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, 0, ze, wireOffset))
             End If
             ' draw the plates
             Dim dl, lprogr As Double
@@ -87,7 +87,7 @@ Partial Module MOD_PileClass
                 End If
                 ' Lfree() + Lfix() is the tip depth. Each plate spans Th from lprogr above the tip
                 ' toward the tip.
-                graphicObjects.Add(FunDrawPipe(myanchor.MyPlates(i).Dh * GeneralInfo.ConvDX, dl * GeneralInfo.ConvDX, Color.DarkGray, xc, yc, zc, Lfree() + Lfix() - lprogr, Lfree() + Lfix() - lprogr + myanchor.MyPlates(i).Th * GeneralInfo.ConvDX, wireOffset))
+                graphicObjects.Add(FunDrawPipe(myanchor.MyPlates(i).Dh * MOD_3D_Project.GeneralInfo.ConvDX, dl * MOD_3D_Project.GeneralInfo.ConvDX, Color.DarkGray, xc, yc, zc, Lfree() + Lfix() - lprogr, Lfree() + Lfix() - lprogr + myanchor.MyPlates(i).Th * MOD_3D_Project.GeneralInfo.ConvDX, wireOffset))
 
             Next
 
@@ -109,19 +109,19 @@ Partial Module MOD_PileClass
             ih = MyPile.Index
 
 
-            Dim myanchor As Helical_Anchor = HelicalAnchors(ih)
+            Dim myanchor As Helical_Anchor = ModMain.HelicalAnchors(ih)
             ' zc is passed by value, so this shift stays local.
             zc = zc + MyPile.Z
 
 
             ' draw the circular section
             If myanchor.SectionType = 0 Then 'pipe
-                graphicObjects.Add(FunDrawPipeDeformed(istg, scale, myanchor.Dp * GeneralInfo.ConvDX, myanchor.Tp * GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, 0, Lfree() + Lfix(), rot))
+                graphicObjects.Add(FunDrawPipeDeformed(istg, scale, myanchor.Dp * MOD_3D_Project.GeneralInfo.ConvDX, myanchor.Tp * MOD_3D_Project.GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, 0, Lfree() + Lfix(), rot))
             ElseIf myanchor.SectionType = 2 Then ' equal leg angle
 
-                graphicObjects.Add(FunDrawRecDeformed(istg, scale, myanchor.Dp * GeneralInfo.ConvDX, myanchor.Tp * GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, 0, Lfree() + Lfix(), rot))
+                graphicObjects.Add(FunDrawRecDeformed(istg, scale, myanchor.Dp * MOD_3D_Project.GeneralInfo.ConvDX, myanchor.Tp * MOD_3D_Project.GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, 0, Lfree() + Lfix(), rot))
             ElseIf myanchor.SectionType = 1 Then ' Hp section
-                graphicObjects.Add(FunDrawRecDeformed(istg, scale, myanchor.Dp * GeneralInfo.ConvDX, myanchor.Dp * GeneralInfo.ConvDX / 2.02, Color.Gray, xc, yc, zc, 0, Lfree() + Lfix(), rot))
+                graphicObjects.Add(FunDrawRecDeformed(istg, scale, myanchor.Dp * MOD_3D_Project.GeneralInfo.ConvDX, myanchor.Dp * MOD_3D_Project.GeneralInfo.ConvDX / 2.02, Color.Gray, xc, yc, zc, 0, Lfree() + Lfix(), rot))
             End If
             'helical shaft grout
             If MyPile.ShaftIsGrouted Then
@@ -130,7 +130,7 @@ Partial Module MOD_PileClass
                 Dim zhin As Double = Lfree()
                 Dim zhfin As Double = Lfree() + Lfix() - MyPile.ShaftGrout_Offset
                 'draw grout
-                graphicObjects.Add(FunDrawPipeDeformed(istg, scale, MyPile.ShaftGroutDiameter * GeneralInfo.ConvDX, MyPile.ShaftGroutDiameter / 2.02 * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, zhin, zhfin, rot))
+                graphicObjects.Add(FunDrawPipeDeformed(istg, scale, MyPile.ShaftGroutDiameter * MOD_3D_Project.GeneralInfo.ConvDX, MyPile.ShaftGroutDiameter / 2.02 * MOD_3D_Project.GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, zhin, zhfin, rot))
 
 
             End If
@@ -141,7 +141,7 @@ Partial Module MOD_PileClass
                 'draw external pipe
                 Dim ze = MyPile.Lexternal
                 'external pipe
-                graphicObjects.Add(FunDrawPipeDeformed(istg, scale, myanchor.ExternalPipe.Dp * GeneralInfo.ConvDX, myanchor.ExternalPipe.Tp * GeneralInfo.ConvDX, Color.DarkGray, xc, yc, zc, 0, ze, rot))
+                graphicObjects.Add(FunDrawPipeDeformed(istg, scale, myanchor.ExternalPipe.Dp * MOD_3D_Project.GeneralInfo.ConvDX, myanchor.ExternalPipe.Tp * MOD_3D_Project.GeneralInfo.ConvDX, Color.DarkGray, xc, yc, zc, 0, ze, rot))
             End If
 
             'External Grouted
@@ -149,7 +149,7 @@ Partial Module MOD_PileClass
                 'draw external grout
                 Dim ze = MyPile.Lexternal
 
-                graphicObjects.Add(FunDrawPipeDeformed(istg, scale, myanchor.RC.H * GeneralInfo.ConvDX, myanchor.RC.H * 0.5 * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, 0, ze, rot))
+                graphicObjects.Add(FunDrawPipeDeformed(istg, scale, myanchor.RC.H * MOD_3D_Project.GeneralInfo.ConvDX, myanchor.RC.H * 0.5 * MOD_3D_Project.GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, 0, ze, rot))
             End If
             ' draw the plates
             Dim dl, lprogr As Double
@@ -164,7 +164,7 @@ Partial Module MOD_PileClass
                 End If
 
 
-                graphicObjects.Add(FunDrawPipe(myanchor.MyPlates(i).Dh * GeneralInfo.ConvDX, dl * GeneralInfo.ConvDX, Color.DarkGray, xc, yc, zc, Lfree() + Lfix() - lprogr, Lfree() + Lfix() - lprogr + myanchor.MyPlates(i).Th * GeneralInfo.ConvDX, rot))
+                graphicObjects.Add(FunDrawPipe(myanchor.MyPlates(i).Dh * MOD_3D_Project.GeneralInfo.ConvDX, dl * MOD_3D_Project.GeneralInfo.ConvDX, Color.DarkGray, xc, yc, zc, Lfree() + Lfix() - lprogr, Lfree() + Lfix() - lprogr + myanchor.MyPlates(i).Th * MOD_3D_Project.GeneralInfo.ConvDX, rot))
 
 
             Next
@@ -185,7 +185,7 @@ Partial Module MOD_PileClass
                 Dim tmpGraphicsObject As GraphicsObjectInt = New GraphicsObjectInt
                 Dim elemListIDtoClone = 2
                 '### get the instance of the first element with same entity
-                Dim myObject = NonHelicalSections(MyPile.Li(i).NonHelicalIndex)
+                Dim myObject = ModMain.NonHelicalSections(MyPile.Li(i).NonHelicalIndex)
                 ' The counts must be current before they size the buffers below.
                 myObject.adjustNumVertexes()
                 ' Each segment is built from two copies of its cross-section, one at the top and

@@ -30,7 +30,7 @@ Partial Module MOD_PileClass
                 Dim numpuntiTot As Integer
                 numpuntiTot = id.Count
                 'calcolo gli indici e i vertici
-                Dim dummysec = NonHelicalSections(MyPile.Li(i).NonHelicalIndex)
+                Dim dummysec = ModMain.NonHelicalSections(MyPile.Li(i).NonHelicalIndex)
                 ' Called before the counts are read, so the array sizes below use the adjusted
                 ' values.
                 dummysec.adjustNumVertexes()
@@ -212,19 +212,19 @@ Partial Module MOD_PileClass
             Dim ind As Integer
             ind = MyPile.Index
             Dim Anchor As Helical_Anchor
-            Anchor = HelicalAnchors(ind)
+            Anchor = ModMain.HelicalAnchors(ind)
 
             If Anchor.SectionType = Helical_Anchor.enumSectionType.Pipe Then
                 ' All three section types draw the same gray pipe over Lfree + Lfix from zc.
-                drawPipe(Anchor.Dp * GeneralInfo.ConvDX, Anchor.Tp * GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, Lfree() + Lfix(), wireOffset)
+                drawPipe(Anchor.Dp * MOD_3D_Project.GeneralInfo.ConvDX, Anchor.Tp * MOD_3D_Project.GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, Lfree() + Lfix(), wireOffset)
 
             ElseIf Anchor.SectionType = Helical_Anchor.enumSectionType.RollInside Then
 
-                drawPipe(Anchor.Dp * GeneralInfo.ConvDX, Anchor.Tp * GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, Lfree() + Lfix(), wireOffset)
+                drawPipe(Anchor.Dp * MOD_3D_Project.GeneralInfo.ConvDX, Anchor.Tp * MOD_3D_Project.GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, Lfree() + Lfix(), wireOffset)
 
             ElseIf Anchor.SectionType = Helical_Anchor.enumSectionType.RollOutside Then
 
-                drawPipe(Anchor.Dp * GeneralInfo.ConvDX, Anchor.Tp * GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, Lfree() + Lfix(), wireOffset)
+                drawPipe(Anchor.Dp * MOD_3D_Project.GeneralInfo.ConvDX, Anchor.Tp * MOD_3D_Project.GeneralInfo.ConvDX, Color.Gray, xc, yc, zc, Lfree() + Lfix(), wireOffset)
 
             End If
             Dim zcStartgrout As Double
@@ -235,20 +235,20 @@ Partial Module MOD_PileClass
                 ' 5.5.
                 zcStartgrout = Lfree()
                 zcFinalGrout = Lfree() + Lfix() - MyPile.ShaftGrout_Offset
-                drawPipe(MyPile.ShaftGroutDiameter * GeneralInfo.ConvDX, Anchor.ExternalPipe.Tp * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc + zcStartgrout, zcFinalGrout - zcStartgrout, wireOffset)
+                drawPipe(MyPile.ShaftGroutDiameter * MOD_3D_Project.GeneralInfo.ConvDX, Anchor.ExternalPipe.Tp * MOD_3D_Project.GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc + zcStartgrout, zcFinalGrout - zcStartgrout, wireOffset)
             End If
 
             If Anchor.HasExternalPipe Then
                 Dim zcFinalExtPipe As Double
                 zcFinalExtPipe = MyPile.Lexternal
-                drawPipe(Anchor.ExternalPipe.Dp * GeneralInfo.ConvDX, Anchor.ExternalPipe.Tp * GeneralInfo.ConvDX, Color.DarkGray, xc, yc, zc, zcFinalExtPipe, wireOffset)
+                drawPipe(Anchor.ExternalPipe.Dp * MOD_3D_Project.GeneralInfo.ConvDX, Anchor.ExternalPipe.Tp * MOD_3D_Project.GeneralInfo.ConvDX, Color.DarkGray, xc, yc, zc, zcFinalExtPipe, wireOffset)
 
             End If
             If Anchor.HasExternalRC Then
                 Dim zcFinalExtRC As Double
                 zcFinalExtRC = MyPile.Lexternal
                 ' The wall thickness is half of H, so the concrete is drawn as a solid cylinder.
-                drawPipe(Anchor.RC.H * GeneralInfo.ConvDX, Anchor.RC.H * 0.5 * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, zcFinalExtRC, wireOffset)
+                drawPipe(Anchor.RC.H * MOD_3D_Project.GeneralInfo.ConvDX, Anchor.RC.H * 0.5 * MOD_3D_Project.GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, zcFinalExtRC, wireOffset)
             End If
 
             For i = 0 To Anchor.MyPlates.Count - 1
@@ -268,7 +268,7 @@ Partial Module MOD_PileClass
                 ' Plates are placed from zc - (Lfree + Lfix), moved by somma_dist, with Th as
                 ' their axial thickness. For example, a total of 8 and InitialOffset 0.5 put the
                 ' first plate at zc - 7.5.
-                drawPipe(Anchor.MyPlates(i).Dh * GeneralInfo.ConvDX, Spessere * GeneralInfo.ConvDX, Color.DarkGray, xc, yc, zc - Lfree() - Lfix() + somma_dist, Anchor.MyPlates(i).Th * GeneralInfo.ConvDX, wireOffset)
+                drawPipe(Anchor.MyPlates(i).Dh * MOD_3D_Project.GeneralInfo.ConvDX, Spessere * MOD_3D_Project.GeneralInfo.ConvDX, Color.DarkGray, xc, yc, zc - Lfree() - Lfix() + somma_dist, Anchor.MyPlates(i).Th * MOD_3D_Project.GeneralInfo.ConvDX, wireOffset)
             Next
         End Sub
     End Class

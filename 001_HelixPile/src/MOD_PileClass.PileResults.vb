@@ -176,32 +176,32 @@ Partial Module MOD_PileClass
                     ' third shows only the mode picked by the tension, cylinder and plate flags.
                     If OptShowCapOnlyFailureModeB = False Then
                         If OptShowAllFailureModesB = False Then
-                            Resul_Tension = "Fcap.tension= " & Math.Round(MyRes.PallGEOtension(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                            Resul_Comp = "Fcap.comp= " & Math.Round(MyRes.PallGEO(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                            Resul_TensionULT = "Fcap.ten.ULT= " & Math.Round(MyRes.PultGEOtension(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                            Resul_CompULT = "Fcap.comp.ULT= " & Math.Round(MyRes.PultGEO(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                            Resul_Tension = "Fcap.tension= " & Math.Round(MyRes.PallGEOtension(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                            Resul_Comp = "Fcap.comp= " & Math.Round(MyRes.PallGEO(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                            Resul_TensionULT = "Fcap.ten.ULT= " & Math.Round(MyRes.PultGEOtension(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                            Resul_CompULT = "Fcap.comp.ULT= " & Math.Round(MyRes.PultGEO(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
                         Else
 
-                            Resul_Tension = "Cylinder.tension.DES= " & Math.Round(MyRes.FXcylinderMethod_Tension(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                            Resul_TensionULT = "Cylinder.tension.ULT= " & Math.Round(MyRes.FXcylinderMethod_Tension_ULT(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                            Resul_Tension = "Cylinder.tension.DES= " & Math.Round(MyRes.FXcylinderMethod_Tension(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                            Resul_TensionULT = "Cylinder.tension.ULT= " & Math.Round(MyRes.FXcylinderMethod_Tension_ULT(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
 
-                            ResultPlatesTension = "Plate.tension.DES= " & Math.Round(MyRes.FXindividualPlateTension(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                            ResultPlatesTensionULT = "Plate.tension.ULT= " & Math.Round(MyRes.FXindividualPlateTension_ULT(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                            ResultPlatesTension = "Plate.tension.DES= " & Math.Round(MyRes.FXindividualPlateTension(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                            ResultPlatesTensionULT = "Plate.tension.ULT= " & Math.Round(MyRes.FXindividualPlateTension_ULT(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
 
-                            ResultPlates = "Plate.comp.DES= " & Math.Round(MyRes.FXindividualPlate(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                            ResultPlatesULT = "Plate.comp.ULT= " & Math.Round(MyRes.FXindividualPlate_ULT(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                            ResultPlates = "Plate.comp.DES= " & Math.Round(MyRes.FXindividualPlate(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                            ResultPlatesULT = "Plate.comp.ULT= " & Math.Round(MyRes.FXindividualPlate_ULT(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
 
-                            Resul_Comp = "Cylinder.comp.DES= " & Math.Round(MyRes.FXcylinderMethod(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                            Resul_CompULT = "Cylinder.comp.ULT= " & Math.Round(MyRes.FXcylinderMethod_ULT(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                            Resul_Comp = "Cylinder.comp.DES= " & Math.Round(MyRes.FXcylinderMethod(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                            Resul_CompULT = "Cylinder.comp.ULT= " & Math.Round(MyRes.FXcylinderMethod_ULT(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
 
                             ' A non-helical pile overwrites the cylinder lines with CAP labels
                             ' using the same values.
                             If IsHelical() = False Then
-                                Resul_Tension = "CAP.tension.DES= " & Math.Round(MyRes.FXcylinderMethod_Tension(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                                Resul_TensionULT = "CAP.tension.ULT= " & Math.Round(MyRes.FXcylinderMethod_Tension_ULT(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                                Resul_Tension = "CAP.tension.DES= " & Math.Round(MyRes.FXcylinderMethod_Tension(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                                Resul_TensionULT = "CAP.tension.ULT= " & Math.Round(MyRes.FXcylinderMethod_Tension_ULT(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
 
-                                Resul_Comp = "CAP.comp.DES= " & Math.Round(MyRes.FXcylinderMethod(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                                Resul_CompULT = "CAP.comp.ULT= " & Math.Round(MyRes.FXcylinderMethod_ULT(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                                Resul_Comp = "CAP.comp.DES= " & Math.Round(MyRes.FXcylinderMethod(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                                Resul_CompULT = "CAP.comp.ULT= " & Math.Round(MyRes.FXcylinderMethod_ULT(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
 
                             End If
                         End If
@@ -211,7 +211,7 @@ Partial Module MOD_PileClass
                         ' it is positive and both settlement options are on for the stage.
                         If IsNothing(MyRes.PYcriteria) = False Then
                             If MyRes.PYcriteria(MyStage).PallGEO > 0 And DS.Stages(MyStage).HelicalSettings.DefineCapFromSettlement And DS.Stages(MyStage).HelicalSettings.PerformSettlementAnalysis Then
-                                LoadSettlementCurve = "Fcap.comp.PY= " & Math.Round(MyRes.PYcriteria(MyStage).PallGEO, Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                                LoadSettlementCurve = "Fcap.comp.PY= " & Math.Round(MyRes.PYcriteria(MyStage).PallGEO, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
                             End If
                         End If
 
@@ -220,24 +220,24 @@ Partial Module MOD_PileClass
                         If IsHelical() Then
 
                             If Show_ResultCylinderB Then
-                                Resul_Tension = "Cylinder.tension= " & Math.Round(MyRes.FXcylinderMethod_Tension(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                                Resul_TensionULT = "Cylinder.tensionULT= " & Math.Round(MyRes.FXcylinderMethod_Tension_ULT(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                                Resul_Tension = "Cylinder.tension= " & Math.Round(MyRes.FXcylinderMethod_Tension(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                                Resul_TensionULT = "Cylinder.tensionULT= " & Math.Round(MyRes.FXcylinderMethod_Tension_ULT(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
                             End If
                             If Show_ResultPlatesB Then
 
-                                Resul_Comp = "Plate.tension= " & Math.Round(MyRes.FXindividualPlateTension(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                                Resul_CompULT = "Plate.tensionULT= " & Math.Round(MyRes.FXindividualPlateTension_ULT(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                                Resul_Comp = "Plate.tension= " & Math.Round(MyRes.FXindividualPlateTension(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                                Resul_CompULT = "Plate.tensionULT= " & Math.Round(MyRes.FXindividualPlateTension_ULT(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
                             End If
                         Else
 
                             If Show_ResultCylinderB Then
-                                Resul_Tension = "Shaft.tension= " & Math.Round(MyRes.FXcylinderMethod_Tension(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                                Resul_TensionULT = "Shaft.tensionULT= " & Math.Round(MyRes.FXcylinderMethod_Tension_ULT(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                                Resul_Tension = "Shaft.tension= " & Math.Round(MyRes.FXcylinderMethod_Tension(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                                Resul_TensionULT = "Shaft.tensionULT= " & Math.Round(MyRes.FXcylinderMethod_Tension_ULT(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
                             End If
                             If Show_ResultPlatesB Then
 
-                                Resul_Comp = "Plate.tension= " & Math.Round(MyRes.FXindividualPlateTension(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                                Resul_CompULT = "Plate.tensionULT= " & Math.Round(MyRes.FXindividualPlateTension_ULT(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                                Resul_Comp = "Plate.tension= " & Math.Round(MyRes.FXindividualPlateTension(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                                Resul_CompULT = "Plate.tensionULT= " & Math.Round(MyRes.FXindividualPlateTension_ULT(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
                             End If
 
                         End If
@@ -248,21 +248,21 @@ Partial Module MOD_PileClass
 
                             If Show_ResultCylinderB Then
 
-                                Resul_Tension = "Cylinder.comp= " & Math.Round(MyRes.FXcylinderMethod(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                                Resul_TensionULT = "Cylinder.compULT= " & Math.Round(MyRes.FXcylinderMethod_ULT(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                                Resul_Tension = "Cylinder.comp= " & Math.Round(MyRes.FXcylinderMethod(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                                Resul_TensionULT = "Cylinder.compULT= " & Math.Round(MyRes.FXcylinderMethod_ULT(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
                             End If
                             If Show_ResultPlatesB Then
 
-                                Resul_Comp = "Plate.comp= " & Math.Round(MyRes.FXindividualPlate(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                                Resul_CompULT = "Plate.compULT= " & Math.Round(MyRes.FXindividualPlate_ULT(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                                Resul_Comp = "Plate.comp= " & Math.Round(MyRes.FXindividualPlate(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                                Resul_CompULT = "Plate.compULT= " & Math.Round(MyRes.FXindividualPlate_ULT(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
                             End If
                         Else
                             ' A non-helical pile in compression has only the cap line. The plate
                             ' slots stay empty.
                             If Show_ResultCylinderB Then
 
-                                Resul_Tension = "CAP.comp= " & Math.Round(MyRes.FXcylinderMethod(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
-                                Resul_TensionULT = "CAP.compULT= " & Math.Round(MyRes.FXcylinderMethod_ULT(MyStage), Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                                Resul_Tension = "CAP.comp= " & Math.Round(MyRes.FXcylinderMethod(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
+                                Resul_TensionULT = "CAP.compULT= " & Math.Round(MyRes.FXcylinderMethod_ULT(MyStage), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
 
                             End If
                         End If
@@ -355,7 +355,7 @@ Partial Module MOD_PileClass
                         If MyRes.TorqueRequired > 0 Then
                             ' MyRes.TorqueRequired is shown only when positive, so a zero or
                             ' negative torque adds no line.
-                            Result1 = "Torque= " & Math.Round(MyRes.TorqueRequired, 3) & GeneralInfo.UnitM & vbNewLine & Result1
+                            Result1 = "Torque= " & Math.Round(MyRes.TorqueRequired, 3) & MOD_3D_Project.GeneralInfo.UnitM & vbNewLine & Result1
                             HT += HTT * (4 / 3)
                         End If
                     End If

@@ -111,8 +111,8 @@ Partial Module MOD_PileClass
             Next I
             ' The compression value is shown by default and the tension value when
             ' OptShowInTension is set, both rounded to 2 decimals.
-            StringToWrite = "Fcylinder = " & Math.Round(MyRes.FXcylinderGEO(MyStage), 2) & " " & GeneralInfo.UnitF
-            If OptShowInTension = True Then StringToWrite = "Fcylinder = " & Math.Round(MyRes.FXcylinderGEO_Tension(MyStage), 2) & " " & GeneralInfo.UnitF
+            StringToWrite = "Fcylinder = " & Math.Round(MyRes.FXcylinderGEO(MyStage), 2) & " " & MOD_3D_Project.GeneralInfo.UnitF
+            If OptShowInTension = True Then StringToWrite = "Fcylinder = " & Math.Round(MyRes.FXcylinderGEO_Tension(MyStage), 2) & " " & MOD_3D_Project.GeneralInfo.UnitF
             ' The label sits at the middle of the p2 edge, 10 px right and 5 px up.
             Dx = (p2(Num).X + p2(0).X) / 2 + 10
             Dy = (p2(Num).Y + p2(0).Y) / 2 - 5
@@ -162,7 +162,7 @@ Partial Module MOD_PileClass
             ' This takes the widest side dimension over all Li entries. With no entries it stays 0
             ' and the width falls to the 2 px minimum.
             For Num = 1 To MyPile.Li.Count
-                DcylMax = Math.Max(DcylMax, CDbl(NonHelicalSections(MyPile.Li(Num - 1).NonHelicalIndex).getDside()))
+                DcylMax = Math.Max(DcylMax, CDbl(ModMain.NonHelicalSections(MyPile.Li(Num - 1).NonHelicalIndex).getDside()))
             Next
             DcylMaxPix = Math.Max(DcylMax * MyI.ConvDX * Scx, 2)
             ' The text moves right by half that width plus 10 px. For example, side 0.3, ConvDX 1
@@ -170,7 +170,7 @@ Partial Module MOD_PileClass
             DX2 = CInt(DX2 + (DcylMaxPix / 2 + 10))
 
 
-            StringToWrite = "Fshaft= " & Math.Round(MyForce, Project3D.GeneralInfo.RoundF) & GeneralInfo.UnitF
+            StringToWrite = "Fshaft= " & Math.Round(MyForce, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
             g.DrawString(StringToWrite, MyFont, Brushes.Black, CSng(DX2), CSng(DY2))
 
         End Sub
@@ -229,7 +229,7 @@ Partial Module MOD_PileClass
             ' The text clears the wider of the shaft (Dp) and the grout, plus 10 px.
             DX2 = CInt(DX2 + (Math.Max(DcylMaxPix, DgroutPix) / 2 + 10))
 
-            StringToWrite = "Fshaft= " & Math.Round(MyForce, Project3D.GeneralInfo.RoundF) & GeneralInfo.UnitF
+            StringToWrite = "Fshaft= " & Math.Round(MyForce, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
             g.DrawString(StringToWrite, MyFont, Brushes.Black, CSng(DX2), CSng(DY2))
 
         End Sub

@@ -1004,9 +1004,9 @@ Module MOD_PileFins
                     ColWP(1, cnt) = "Bottom"
                 End If
                 ColWP(2, cnt) = Math.Round(wp.THETA_DEG, 2)
-                Dim IID As Integer = PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, wp.CONFIG_TAG)
+                Dim IID As Integer = PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, wp.CONFIG_TAG)
                 If IID >= 0 Then
-                    ColWP(3, cnt) = Project3D.PileFinConfigs(IID).NAME
+                    ColWP(3, cnt) = MOD_3D_Project.Project3D.PileFinConfigs(IID).NAME
                 Else
                     ColWP(3, cnt) = "Not found"
                 End If
@@ -1023,7 +1023,7 @@ Module MOD_PileFins
             If L.Count = 0 Then Return Nothing
             Dim res As New List(Of String)
             For Each fin As PileFinArrangement In L
-                Dim id As Integer = PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, fin.CONFIG_TAG)
+                Dim id As Integer = PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, fin.CONFIG_TAG)
                 If id >= 0 AndAlso Not (res.Contains(fin.CONFIG_TAG)) Then
                     res.Add(fin.CONFIG_TAG)
                 End If
@@ -1040,10 +1040,10 @@ Module MOD_PileFins
             Dim resName As New List(Of String)
             Dim res As New List(Of PileFinConfiguration)
             For Each fin As PileFinArrangement In L
-                Dim id As Integer = PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, fin.CONFIG_TAG)
+                Dim id As Integer = PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, fin.CONFIG_TAG)
                 If id >= 0 AndAlso Not (resName.Contains(fin.CONFIG_TAG)) Then
                     resName.Add(fin.CONFIG_TAG)
-                    res.Add(Project3D.PileFinConfigs(id))
+                    res.Add(MOD_3D_Project.Project3D.PileFinConfigs(id))
                 End If
             Next
             Return res

@@ -295,7 +295,7 @@ Module MOD_PileResultsTracker
                     If I >= 0 Then
                         MyPEN = Pens.Black
                         DrawCrossHair(g, SH.Xpixel(I), SH.Ypixel(I), MyS, MyPEN)
-                        MyText = Math.Round(SH.TrackVal(I), Project3D.GeneralInfo.RoundF) & GeneralInfo.UnitS
+                        MyText = Math.Round(SH.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitS
                         DrawAllignedVal(g, SH.Xpixel(I), SH.Ypixel(I), MyS, MyText, SH.TrackVal(I), MyFontSmall)
                     End If
                 End If
@@ -306,7 +306,7 @@ Module MOD_PileResultsTracker
                     If I >= 0 Then
                         MyPEN = Pens.Black
                         DrawCrossHair(g, uWave.Xpixel(I), uWave.Ypixel(I), MyS, MyPEN)
-                        MyText = Math.Round(uWave.TrackVal(I), Project3D.GeneralInfo.RoundF) & GeneralInfo.UnitF
+                        MyText = Math.Round(uWave.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
                         DrawAllignedVal(g, uWave.Xpixel(I), uWave.Ypixel(I), MyS, MyText, uWave.TrackVal(I), MyFontSmall)
                     End If
                 End If
@@ -317,7 +317,7 @@ Module MOD_PileResultsTracker
                     If I >= 0 Then
                         MyPEN = Pens.Black
                         DrawCrossHair(g, M.Xpixel(I), M.Ypixel(I), MyS, MyPEN)
-                        MyText = Math.Round(M.TrackVal(I), Project3D.GeneralInfo.RoundM) & GeneralInfo.UnitM
+                        MyText = Math.Round(M.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundM) & MOD_3D_Project.GeneralInfo.UnitM
                         DrawAllignedVal(g, M.Xpixel(I), M.Ypixel(I), MyS, MyText, M.TrackVal(I), MyFontSmall)
                     End If
                 End If
@@ -328,7 +328,7 @@ Module MOD_PileResultsTracker
                     If I >= 0 Then
                         MyPEN = Pens.Black
                         DrawCrossHair(g, V.Xpixel(I), V.Ypixel(I), MyS, MyPEN)
-                        MyText = Math.Round(V.TrackVal(I), Project3D.GeneralInfo.RoundF) & GeneralInfo.UnitF
+                        MyText = Math.Round(V.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
                         DrawAllignedVal(g, V.Xpixel(I), V.Ypixel(I), MyS, MyText, V.TrackVal(I), MyFontSmall)
                     End If
                 End If
@@ -339,7 +339,7 @@ Module MOD_PileResultsTracker
                     If I >= 0 Then
                         MyPEN = Pens.Black
                         DrawCrossHair(g, DX.Xpixel(I), DX.Ypixel(I), MyS, MyPEN)
-                        MyText = Math.Round(DX.TrackVal(I), Project3D.GeneralInfo.RoundDX) & GeneralInfo.UnitD
+                        MyText = Math.Round(DX.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & MOD_3D_Project.GeneralInfo.UnitD
                         DrawAllignedVal(g, DX.Xpixel(I), DX.Ypixel(I), MyS, MyText, DX.TrackVal(I), MyFontSmall)
                     End If
                 End If
@@ -352,7 +352,7 @@ Module MOD_PileResultsTracker
                         DrawCrossHair(g, DY.Xpixel(I), DY.Ypixel(I), MyS, MyPEN)
                         ' The label reads as "load@settlement". TrackY is negated again so the
                         ' settlement, stored negative for plotting, is shown as a positive number.
-                        MyText = Math.Round(DY.TrackVal(I), Project3D.GeneralInfo.RoundF) & GeneralInfo.UnitF & "@" & Math.Round(-DY.TrackY(I), Project3D.GeneralInfo.RoundDX) & GeneralInfo.UnitD
+                        MyText = Math.Round(DY.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF & "@" & Math.Round(-DY.TrackY(I), MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & MOD_3D_Project.GeneralInfo.UnitD
                         DrawAllignedVal(g, DY.Xpixel(I), DY.Ypixel(I), MyS, MyText, DY.TrackVal(I), MyFontSmall)
                     End If
                 End If
@@ -365,7 +365,7 @@ Module MOD_PileResultsTracker
                     If I >= 0 Then
                         MyPEN = Pens.Black
                         DrawCrossHair(g, GEOALL.Xpixel(I), GEOALL.Ypixel(I), MyS, MyPEN)
-                        MyText = Math.Round(GEOALL.TrackVal(I), Project3D.GeneralInfo.RoundF) & GeneralInfo.UnitF
+                        MyText = Math.Round(GEOALL.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
                         DrawAllignedVal(g, GEOALL.Xpixel(I), GEOALL.Ypixel(I), MyS, MyText, GEOALL.TrackVal(I), MyFontSmall)
                     End If
                 End If
@@ -375,7 +375,7 @@ Module MOD_PileResultsTracker
                         If I >= 0 Then
                             MyPEN = Pens.Black
                             DrawCrossHair(g, GEOULT.Xpixel(I), GEOULT.Ypixel(I), MyS, MyPEN)
-                            MyText = Math.Round(GEOULT.TrackVal(I), Project3D.GeneralInfo.RoundF) & GeneralInfo.UnitF
+                            MyText = Math.Round(GEOULT.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitF
                             DrawAllignedVal(g, GEOULT.Xpixel(I), GEOULT.Ypixel(I), MyS, MyText, GEOULT.TrackVal(I), MyFontSmall)
                         End If
                     End If
@@ -388,7 +388,7 @@ Module MOD_PileResultsTracker
                         MyPEN = Pens.Black
                         DrawCrossHair(g, Torque.Xpixel(I), Torque.Ypixel(I), MyS, MyPEN)
                         ' Torque is labelled with the moment unit, not the force unit.
-                        MyText = Math.Round(Torque.TrackVal(I), Project3D.GeneralInfo.RoundF) & GeneralInfo.UnitM
+                        MyText = Math.Round(Torque.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo.UnitM
                         DrawAllignedVal(g, Torque.Xpixel(I), Torque.Ypixel(I), MyS, MyText, Torque.TrackVal(I), MyFontSmall)
                     End If
                 End If
@@ -400,7 +400,7 @@ Module MOD_PileResultsTracker
                         MyPEN = Pens.Black
                         DrawCrossHair(g, tF_shaft.Xpixel(I), tF_shaft.Ypixel(I), MyS, MyPEN)
                         ' Side shear is rounded to two more decimals than the force values.
-                        MyText = Math.Round(tF_shaft.TrackVal(I), Project3D.GeneralInfo.RoundF + 2) & GeneralInfo.UnitS
+                        MyText = Math.Round(tF_shaft.TrackVal(I), MOD_3D_Project.Project3D.GeneralInfo.RoundF + 2) & MOD_3D_Project.GeneralInfo.UnitS
                         DrawAllignedVal(g, tF_shaft.Xpixel(I), tF_shaft.Ypixel(I), MyS, MyText, tF_shaft.TrackVal(I), MyFontSmall)
                     End If
                 End If

@@ -96,8 +96,8 @@ Partial Module MOD_PileSettlementAnalysis
             Dim SetStressPointADJUSTMENTS As Boolean = True
             ' During torque examination the shaft-diameter adjustments are not applied.
             If IsExaminingTorque Then SetStressPointADJUSTMENTS = False
-            Set_Dshaft_AtStressPoints(STRP, HelicalAnchors(HP.Index), DS, HP, SetStressPointADJUSTMENTS, RestrictXToD)
-            SetStressPointDesignShear(MyN, STRP, UseSoilBonds, DS, HA, tempECHO, HelicalAnchors(HP.Index), MyXL, HP)
+            Set_Dshaft_AtStressPoints(STRP, ModMain.HelicalAnchors(HP.Index), DS, HP, SetStressPointADJUSTMENTS, RestrictXToD)
+            SetStressPointDesignShear(MyN, STRP, UseSoilBonds, DS, HA, tempECHO, ModMain.HelicalAnchors(HP.Index), MyXL, HP)
 
             If DS.SPTindex >= 0 Then
                 Try
@@ -108,11 +108,11 @@ Partial Module MOD_PileSettlementAnalysis
                     If HA.UseTexasDOTcone AndAlso P3.SPT_Records(DS.SPTindex).IsTexasCone Then
                         Select Case HA.TXdotMethod
                             Case 0
-                                SetStressPointDesignShearTexasCone(MyN, STRP, DS, HA, tempECHO, HelicalAnchors(HP.Index), MyXL, HP, P3.SPT_Records(DS.SPTindex))
+                                SetStressPointDesignShearTexasCone(MyN, STRP, DS, HA, tempECHO, ModMain.HelicalAnchors(HP.Index), MyXL, HP, P3.SPT_Records(DS.SPTindex))
                             Case 1
-                                SetStressPointDesignShearTexasConeSalman(MyN, STRP, DS, HA, tempECHO, HelicalAnchors(HP.Index), MyXL, HP, P3.SPT_Records(DS.SPTindex))
+                                SetStressPointDesignShearTexasConeSalman(MyN, STRP, DS, HA, tempECHO, ModMain.HelicalAnchors(HP.Index), MyXL, HP, P3.SPT_Records(DS.SPTindex))
                             Case 2
-                                SetStressPointDesignShearTexasConeSalman2024(MyN, STRP, DS, HA, tempECHO, HelicalAnchors(HP.Index), MyXL, HP, P3.SPT_Records(DS.SPTindex))
+                                SetStressPointDesignShearTexasConeSalman2024(MyN, STRP, DS, HA, tempECHO, ModMain.HelicalAnchors(HP.Index), MyXL, HP, P3.SPT_Records(DS.SPTindex))
                         End Select
                     End If
                 Catch ex As Exception
@@ -127,7 +127,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If HA.DCP_Method > 0 Then
                         Select Case HA.DCP_Method
                             Case 1
-                                SetStressPointDesignShearTRM_DIP(MyN, STRP, DS, HA, tempECHO, HelicalAnchors(HP.Index), MyXL, HP, P3.DCP_Records(DS.DCP_Index))
+                                SetStressPointDesignShearTRM_DIP(MyN, STRP, DS, HA, tempECHO, ModMain.HelicalAnchors(HP.Index), MyXL, HP, P3.DCP_Records(DS.DCP_Index))
                         End Select
                     End If
                 Catch ex As Exception
@@ -150,7 +150,7 @@ Partial Module MOD_PileSettlementAnalysis
             'SHAFT RESISTANCE
 
             'CALCULATE SHAFT CAPACITIES:  AXIAL STEEL & GEOTECHNICAL SHEAR
-            HRES.FXshaftGEO_ULT(MyN) = Return_ShaftGEO(HelicalAnchors(HP.Index), DS, STRP, HP)
+            HRES.FXshaftGEO_ULT(MyN) = Return_ShaftGEO(ModMain.HelicalAnchors(HP.Index), DS, STRP, HP)
             HeliC = HP.MyPlates.GetUpperBound(0)
             If HP.MyPlates(HeliC).IsVirtualPlate Then
                 ' The last plate is virtual and lies more than 2.5 plate diameters from the plate
@@ -167,7 +167,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' hplate is the distance from the stress point to the plate chosen above. It sets the
             ' cylinder shaft length and is also passed to the AASHTO factors.
             hplate = StressPointDistanceToHelicalPlate(iP, HP.MyPlates(HeliC), STRP)
-            HRES.FXshaftCylinderGEO_ULT(MyN) = Return_ShaftGEO(HelicalAnchors(HP.Index), DS, STRP, HP, hplate, RestrictXToD)
+            HRES.FXshaftCylinderGEO_ULT(MyN) = Return_ShaftGEO(ModMain.HelicalAnchors(HP.Index), DS, STRP, HP, hplate, RestrictXToD)
 
             ' Both ultimate shaft values are zeroed before the design division below, so the
             ' design and tension shaft values also come out zero.
@@ -178,31 +178,31 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             ' The plate-mode shaft line is written for every pile, including single-plate piles.
-            MyXL.Add_SimpleEqual("R", "GEO.SHAFT_PL.ULT", Round(HRES.FXshaftGEO_ULT(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF & " (Shaft resistance for plate mode)")
+            MyXL.Add_SimpleEqual("R", "GEO.SHAFT_PL.ULT", Round(HRES.FXshaftGEO_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " (Shaft resistance for plate mode)")
 
             If isPlatedBasedPile Then
-                MyXL.Add_SimpleEqual("L", "CYL.1", Round(hplate, 3) & GeneralInfo.UnitL, " length from tip to top plate for shaft resistance in cylinder mode.")
-                MyXL.Add_SimpleEqual("R", "GEO.SHAFT_CYL.ULT", Round(HRES.FXshaftCylinderGEO_ULT(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF & " (Shaft resistance for cylinder mode)")
+                MyXL.Add_SimpleEqual("L", "CYL.1", Round(hplate, 3) & MOD_3D_Project.GeneralInfo.UnitL, " length from tip to top plate for shaft resistance in cylinder mode.")
+                MyXL.Add_SimpleEqual("R", "GEO.SHAFT_CYL.ULT", Round(HRES.FXshaftCylinderGEO_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " (Shaft resistance for cylinder mode)")
             End If
 
             'DESIGN STRENGTH IN COMPRESSION
-            HRES.FXcylinderGEO_ULT(MyN) = Return_CylinderGEO(HelicalAnchors(HP.Index), DS, STRP, HP)
-            If isPlatedBasedPile Then MyXL.Add_SimpleEqual("R", "GEO.CYL.ULT", Round(HRES.FXcylinderGEO_ULT(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF & " (Cylinder body ultimate geotechnical strength)")
+            HRES.FXcylinderGEO_ULT(MyN) = Return_CylinderGEO(ModMain.HelicalAnchors(HP.Index), DS, STRP, HP)
+            If isPlatedBasedPile Then MyXL.Add_SimpleEqual("R", "GEO.CYL.ULT", Round(HRES.FXcylinderGEO_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " (Cylinder body ultimate geotechnical strength)")
             ' Design = ultimate / FS_Shaft. For example, 120 / 2 = 60. The cylinder body uses
             ' FS_Shaft, not FS_Bearing. An FS_Shaft of 0 yields Infinity rather than an error.
             HRES.FXcylinderGEO(MyN) = HRES.FXcylinderGEO_ULT(MyN) / FS_Shaft
-            If isPlatedBasedPile Then MyXL.Add_TwoParameterFractionExtended("R", "GEO.CYL.DES", "R", "GEO.CYL.ULT", "", "FS", "SHAFT.GEO", "", Round(HRES.FXcylinderGEO(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF, Round(HRES.FXcylinderGEO_ULT(MyN), (Project3D.GeneralInfo.RoundF)), 1, 1, Round(FS_Shaft, 3))
+            If isPlatedBasedPile Then MyXL.Add_TwoParameterFractionExtended("R", "GEO.CYL.DES", "R", "GEO.CYL.ULT", "", "FS", "SHAFT.GEO", "", Round(HRES.FXcylinderGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF, Round(HRES.FXcylinderGEO_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), 1, 1, Round(FS_Shaft, 3))
 
             'DESIGN STRENGTH IN TENSION
             HRES.FXcylinderGEO_Tension(MyN) = HRES.FXcylinderGEO(MyN)
 
             'DESIGN SHAFT STRENGTH IN BOTH TENSION AND COMPRESSION
             HRES.FXshaftGEO(MyN) = HRES.FXshaftGEO_ULT(MyN) / FS_Shaft
-            MyXL.Add_TwoParameterFractionExtended("R", "GEO.SHAFT.DES", "R", "GEO.SHAFT.ULT", "", "FS", "SHAFT.GEO", "", Round(HRES.FXshaftGEO(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF, Round(HRES.FXshaftGEO_ULT(MyN), (Project3D.GeneralInfo.RoundF)), 1, 1, Round(FS_Shaft, 3))
+            MyXL.Add_TwoParameterFractionExtended("R", "GEO.SHAFT.DES", "R", "GEO.SHAFT.ULT", "", "FS", "SHAFT.GEO", "", Round(HRES.FXshaftGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF, Round(HRES.FXshaftGEO_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), 1, 1, Round(FS_Shaft, 3))
 
             'DESIGN ABOVE VALUES WITHIN CYLINDER STRENGTHS
             HRES.FXshaftCylinderGEO(MyN) = HRES.FXshaftCylinderGEO_ULT(MyN) / FS_Shaft
-            If isPlatedBasedPile Then MyXL.Add_TwoParameterFractionExtended("R", "GEO.SHAFT_CYL.DES", "R", "GEO.SHAFT_CYL.ULT", "", "FS", "SHAFT.GEO", "", Round(HRES.FXshaftCylinderGEO(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF, Round(HRES.FXshaftCylinderGEO_ULT(MyN), (Project3D.GeneralInfo.RoundF)), 1, 1, Round(FS_Shaft, 3))
+            If isPlatedBasedPile Then MyXL.Add_TwoParameterFractionExtended("R", "GEO.SHAFT_CYL.DES", "R", "GEO.SHAFT_CYL.ULT", "", "FS", "SHAFT.GEO", "", Round(HRES.FXshaftCylinderGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF, Round(HRES.FXshaftCylinderGEO_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), 1, 1, Round(FS_Shaft, 3))
 
             ' Outside AASHTO, tension shaft design equals compression shaft design. The AASHTO
             ' block later splits them.
@@ -217,21 +217,21 @@ Partial Module MOD_PileSettlementAnalysis
             ' top plate mHpl and has no tip term.
             HRES.FXcylinderMethod(MyN) = HRES.FXcylinderGEO(MyN) + HRES.MyPlates(0).CAPGEO(MyN) + HRES.FXshaftCylinderGEO(MyN) + HRES.MyTipPlate.CAPGEO(MyN)
             If isPlatedBasedPile Then MyXL.Add_SimpleText("Calculate design cylinder strength mode in compression:")
-            If isPlatedBasedPile Then MyXL.Add_FourParameterAdd("R", "GEO.CYLINDER.DES", "R", "GEO.CYL.DES", "", "+", "Q", "PL.1.DES", "", "+", "R", "GEO.SHAFT_CYL.DES", "", "+", "Q", "TIP.DES", "", Round(HRES.FXcylinderGEO(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.MyPlates(0).CAPGEO(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftCylinderGEO(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.MyTipPlate.CAPGEO(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.FXcylinderMethod(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+            If isPlatedBasedPile Then MyXL.Add_FourParameterAdd("R", "GEO.CYLINDER.DES", "R", "GEO.CYL.DES", "", "+", "Q", "PL.1.DES", "", "+", "R", "GEO.SHAFT_CYL.DES", "", "+", "Q", "TIP.DES", "", Round(HRES.FXcylinderGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.MyPlates(0).CAPGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftCylinderGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.MyTipPlate.CAPGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.FXcylinderMethod(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             '-----
             HRES.FXcylinderMethod_ULT(MyN) = HRES.FXcylinderGEO_ULT(MyN) + HRES.MyPlates(0).CAPGEOULT(MyN) + HRES.FXshaftCylinderGEO_ULT(MyN) + HRES.MyTipPlate.CAPGEOULT(MyN)
             If isPlatedBasedPile Then MyXL.Add_SimpleText("Calculate ultimate cylinder strength mode in compression:")
-            If isPlatedBasedPile Then MyXL.Add_FourParameterAdd("R", "GEO.CYLINDER.ULT", "R", "GEO.CYL.ULT", "", "+", "Q", "PL.1.ULT", "", "+", "R", "GEO.SHAFT_CYL.ULT", "", "+", "Q", "TIP.ULT", "", Round(HRES.FXcylinderGEO_ULT(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.MyPlates(0).CAPGEOULT(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftCylinderGEO_ULT(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.MyTipPlate.CAPGEOULT(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.FXcylinderMethod_ULT(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+            If isPlatedBasedPile Then MyXL.Add_FourParameterAdd("R", "GEO.CYLINDER.ULT", "R", "GEO.CYL.ULT", "", "+", "Q", "PL.1.ULT", "", "+", "R", "GEO.SHAFT_CYL.ULT", "", "+", "Q", "TIP.ULT", "", Round(HRES.FXcylinderGEO_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.MyPlates(0).CAPGEOULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftCylinderGEO_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.MyTipPlate.CAPGEOULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.FXcylinderMethod_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             'DESIGN
             HRES.FXcylinderMethod_Tension(MyN) = HRES.FXcylinderGEO(MyN) + HRES.MyPlates(mHpl).CAPGEO_TENS(MyN) + HRES.FXshaftCylinderGEOtension(MyN)
             If isPlatedBasedPile Then MyXL.Add_SimpleText("Calculate design cylinder strength mode in tension:")
             ' The plate number in the report is 1-based, so top plate index mHpl is printed as
             ' mHpl + 1.
-            If isPlatedBasedPile Then MyXL.Add_ThreeParameterAdd("R", "GEO.CYLINDER.DES.T", "R", "GEO.CYL.DES", "", "+", "Q", "PL." & CStr(mHpl + 1) & ".DES.T", "", "+", "R", "GEO.SHAFT_CYL.DES", "", Round(HRES.FXcylinderGEO(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.MyPlates(mHpl).CAPGEO_TENS(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftCylinderGEOtension(MyN), (Project3D.GeneralInfo.RoundF)), CStr(Round(HRES.FXcylinderMethod_Tension(MyN), (Project3D.GeneralInfo.RoundF))), Project3D.GeneralInfo.UnitF)
+            If isPlatedBasedPile Then MyXL.Add_ThreeParameterAdd("R", "GEO.CYLINDER.DES.T", "R", "GEO.CYL.DES", "", "+", "Q", "PL." & CStr(mHpl + 1) & ".DES.T", "", "+", "R", "GEO.SHAFT_CYL.DES", "", Round(HRES.FXcylinderGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.MyPlates(mHpl).CAPGEO_TENS(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftCylinderGEOtension(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), CStr(Round(HRES.FXcylinderMethod_Tension(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF))), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             'ULTIMATE
             HRES.FXcylinderMethod_Tension_ULT(MyN) = HRES.FXcylinderGEO_ULT(MyN) + HRES.MyPlates(mHpl).CAPGEOULT_TENS(MyN) + HRES.FXshaftCylinderGEO_ULT(MyN)
             If isPlatedBasedPile Then MyXL.Add_SimpleText("Calculate ultimate cylinder strength mode in tension:")
-            If isPlatedBasedPile Then MyXL.Add_ThreeParameterAdd("R", "GEO.CYLINDER.ULT.T", "R", "GEO.CYL.ULT", "", "+", "Q", "PL." & CStr(mHpl + 1) & ".ULT.T", "", "+", "R", "GEO.SHAFT_CYL.ULT", "", Round(HRES.FXcylinderGEO_ULT(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.MyPlates(mHpl).CAPGEOULT_TENS(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftCylinderGEO_ULT(MyN), (Project3D.GeneralInfo.RoundF)), CStr(Round(HRES.FXcylinderMethod_Tension_ULT(MyN), (Project3D.GeneralInfo.RoundF))), Project3D.GeneralInfo.UnitF)
+            If isPlatedBasedPile Then MyXL.Add_ThreeParameterAdd("R", "GEO.CYLINDER.ULT.T", "R", "GEO.CYL.ULT", "", "+", "Q", "PL." & CStr(mHpl + 1) & ".ULT.T", "", "+", "R", "GEO.SHAFT_CYL.ULT", "", Round(HRES.FXcylinderGEO_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.MyPlates(mHpl).CAPGEOULT_TENS(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftCylinderGEO_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), CStr(Round(HRES.FXcylinderMethod_Tension_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF))), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
 
             MyXL.Add_SimpleText("Calculate individual plate failure mode capacities:")
 
@@ -252,44 +252,44 @@ Partial Module MOD_PileSettlementAnalysis
             'compression
             MyXL.Add_SimpleText("Calculate design capacities for all plates in compression:")
             For iP = 0 To HP.MyPlates.GetUpperBound(0)
-                MyXL.Add_SimpleEqual("Design plate capacity Q", "PL." & CStr(iP + 1) & ".DES", Round(HRES.MyPlates(iP).CAPGEO(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("Design plate capacity Q", "PL." & CStr(iP + 1) & ".DES", Round(HRES.MyPlates(iP).CAPGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             Next
-            MyXL.Add_SimpleEqual("Sum for all plates: Q", "PLATES.DES", (Round(PD, (Project3D.GeneralInfo.RoundF))), Project3D.GeneralInfo.UnitF)
+            MyXL.Add_SimpleEqual("Sum for all plates: Q", "PLATES.DES", (Round(PD, (MOD_3D_Project.Project3D.GeneralInfo.RoundF))), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
 
             'ADD SHAFT CAPACITY TO PLATES
             HRES.FXindividualPlate(MyN) = PD + HRES.FXshaftGEO(MyN) + HRES.MyTipPlate.CAPGEO(MyN)
 
 
             MyXL.Add_SimpleText("Design capacity for individual failure mode in compression:")
-            MyXL.Add_ThreeParameterAdd("R", "PLATE-MODE.DES", "Q", "PLATES.DES", "", "+", "R", "GEO.SHAFT.DES", "", "+", "Q", "GEO.TIP.DES", "", Round(PD, (Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftGEO(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.MyTipPlate.CAPGEO(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.FXindividualPlate(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+            MyXL.Add_ThreeParameterAdd("R", "PLATE-MODE.DES", "Q", "PLATES.DES", "", "+", "R", "GEO.SHAFT.DES", "", "+", "Q", "GEO.TIP.DES", "", Round(PD, (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.MyTipPlate.CAPGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.FXindividualPlate(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
 
             'Ultimate
             MyXL.Add_SimpleText("Calculate ultimate capacities for all plates in compression:")
             For iP = 0 To HP.MyPlates.GetUpperBound(0)
-                MyXL.Add_SimpleEqual("Ultimate plate capacity Q", "PL." & CStr(iP + 1) & ".ULT", Round(HRES.MyPlates(iP).CAPGEOULT(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("Ultimate plate capacity Q", "PL." & CStr(iP + 1) & ".ULT", Round(HRES.MyPlates(iP).CAPGEOULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             Next
             HRES.FXindividualPlate_ULT(MyN) = PDult + HRES.FXshaftGEO_ULT(MyN) + HRES.MyTipPlate.CAPGEOULT(MyN)
             MyXL.Add_SimpleText("Ultimate capacity for individual failure mode in compression:")
-            MyXL.Add_ThreeParameterAdd("R", "PLATE-MODE.ULT", "Q", "PLATES.ULT", "", "+", "R", "GEO.SHAFT.ULT", "", "+", "Q", "GEO.TIP.ULT", "", Round(PDult, (Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftGEO_ULT(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.MyTipPlate.CAPGEOULT(MyN), (Project3D.GeneralInfo.RoundF)), Round(HRES.FXindividualPlate_ULT(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+            MyXL.Add_ThreeParameterAdd("R", "PLATE-MODE.ULT", "Q", "PLATES.ULT", "", "+", "R", "GEO.SHAFT.ULT", "", "+", "Q", "GEO.TIP.ULT", "", Round(PDult, (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftGEO_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.MyTipPlate.CAPGEOULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.FXindividualPlate_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
 
             'Tension
             'Design
             MyXL.Add_SimpleText("Calculate capacities for individual plate mode in tension:")
             MyXL.Add_SimpleText("Calculate design capacity:")
             For iP = 0 To HP.MyPlates.GetUpperBound(0)
-                MyXL.Add_SimpleEqual("Design tension plate capacity Q", "PL." & CStr(iP + 1) & ".DES.T", Round(HRES.MyPlates(iP).CAPGEO_TENS(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("Design tension plate capacity Q", "PL." & CStr(iP + 1) & ".DES.T", Round(HRES.MyPlates(iP).CAPGEO_TENS(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             Next
             ' Plate mode in tension has no tip term; the tip only resists compression.
             HRES.FXindividualPlateTension(MyN) = tmpQdirect + HRES.FXshaftTensionGEO(MyN)
-            MyXL.Add_TwoParameterAdd("R", "PLATE-MODE.DES.TENSION", "Q", "PLATES.DES.TENSION", "R", "GEO.SHAFT.DES.TENSION", Round(HRES.FXindividualPlateTension(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF, Round(tmpQdirect, (Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftTensionGEO(MyN), (Project3D.GeneralInfo.RoundF)))
+            MyXL.Add_TwoParameterAdd("R", "PLATE-MODE.DES.TENSION", "Q", "PLATES.DES.TENSION", "R", "GEO.SHAFT.DES.TENSION", Round(HRES.FXindividualPlateTension(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF, Round(tmpQdirect, (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftTensionGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)))
             'Ultimate
             MyXL.Add_SimpleText("Calculate ultimate capacity:")
             For iP = 0 To HP.MyPlates.GetUpperBound(0)
-                MyXL.Add_SimpleEqual("Ultimate tension plate capacity Q", "PL." & CStr(iP + 1) & ".ULT.T", Round(HRES.MyPlates(iP).CAPGEOULT_TENS(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("Ultimate tension plate capacity Q", "PL." & CStr(iP + 1) & ".ULT.T", Round(HRES.MyPlates(iP).CAPGEOULT_TENS(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             Next
             ' The ultimate tension shaft term is the same value as the ultimate compression shaft.
             HRES.FXindividualPlateTension_ULT(MyN) = tmpFSDIRECT + HRES.FXshaftGEO_ULT(MyN)
-            MyXL.Add_TwoParameterAdd("R", "PLATE-MODE.ULT.TENSION", "Q", "PLATES.ULT.TENSION", "R", "GEO.SHAFT.ULT.TENSION", Round(HRES.FXindividualPlateTension_ULT(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF, Round(tmpFSDIRECT, (Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftGEO_ULT(MyN), (Project3D.GeneralInfo.RoundF)))
+            MyXL.Add_TwoParameterAdd("R", "PLATE-MODE.ULT.TENSION", "Q", "PLATES.ULT.TENSION", "R", "GEO.SHAFT.ULT.TENSION", Round(HRES.FXindividualPlateTension_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF, Round(tmpFSDIRECT, (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), Round(HRES.FXshaftGEO_ULT(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)))
             'END CALCULATE INDIVIDUAL PLATE FAILURE MODE BEARING CAPACITY
             If HP.MyPlates.GetUpperBound(0) = 0 Then
                 MyXL.Add_SimpleText("Cylinder failure mode not calculated since pile has only one plate.")
@@ -348,27 +348,27 @@ Partial Module MOD_PileSettlementAnalysis
 
             If isPlatedBasedPile Then
                 MyXL.Add_SimpleText("The critical design geotechnical capacity in compression is determined from:")
-                MyXL.Add_TwoParameterMinComma("R", "GEO.DES.COMP", "R", "PLATE-MODE.DES", "R", "GEO.CYLINDER.DES", Round(HRES.PallGEO(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_TwoParameterMinComma("R", "GEO.DES.COMP", "R", "PLATE-MODE.DES", "R", "GEO.CYLINDER.DES", Round(HRES.PallGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 MyXL.Add_SimpleText("The critical ultimate geotechnical capacity in compression is determined from:")
-                MyXL.Add_TwoParameterMinComma("R", "GEO.ULT.COMP", "R", "PLATE-MODE.ULT", "R", "GEO.CYLINDER.ULT", Round(HRES.PultGEO(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_TwoParameterMinComma("R", "GEO.ULT.COMP", "R", "PLATE-MODE.ULT", "R", "GEO.CYLINDER.ULT", Round(HRES.PultGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
 
                 MyXL.Add_SimpleText("The critical design geotechnical capacity in tension is determined from:")
-                MyXL.Add_TwoParameterMinComma("R", "GEO.DES.TENSION", "R", "PLATE-MODE.DES.T", "R", "GEO.CYLINDER.DES.T", Round(HRES.PallGEOtension(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_TwoParameterMinComma("R", "GEO.DES.TENSION", "R", "PLATE-MODE.DES.T", "R", "GEO.CYLINDER.DES.T", Round(HRES.PallGEOtension(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 MyXL.Add_SimpleText("The critical ultimate geotechnical capacity in tension is determined from:")
-                MyXL.Add_TwoParameterMinComma("R", "GEO.ULT.TENSION", "R", "PLATE-MODE.ULT.TENSION", "R", "GEO.CYLINDER.ULT.T", Round(HRES.PultGEOtension(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_TwoParameterMinComma("R", "GEO.ULT.TENSION", "R", "PLATE-MODE.ULT.TENSION", "R", "GEO.CYLINDER.ULT.T", Round(HRES.PultGEOtension(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             Else
                 ' The report wording for single-plate piles relies on the cylinder values sitting
                 ' just above plate mode.
                 MyXL.Add_SimpleText("Pile has one plate, individual plate mode controls capacity:")
                 MyXL.Add_SimpleText("The critical design geotechnical capacity in compression is:")
-                MyXL.Add_SimpleEqual("R", "GEO.DES.COMP", Round(HRES.PallGEO(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("R", "GEO.DES.COMP", Round(HRES.PallGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 MyXL.Add_SimpleText("The ultimate design geotechnical capacity in compression is:")
-                MyXL.Add_SimpleEqual("R", "GEO.ULT.COMP", Round(HRES.PultGEO(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("R", "GEO.ULT.COMP", Round(HRES.PultGEO(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
 
                 MyXL.Add_SimpleText("The critical design geotechnical capacity in tension is:")
-                MyXL.Add_SimpleEqual("R", "GEO.DES.TENSION", Round(HRES.PallGEOtension(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("R", "GEO.DES.TENSION", Round(HRES.PallGEOtension(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 MyXL.Add_SimpleText("The ultimate design geotechnical capacity in tension is:")
-                MyXL.Add_SimpleEqual("R", "GEO.ULT.TENSION", Round(HRES.PultGEOtension(MyN), (Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("R", "GEO.ULT.TENSION", Round(HRES.PultGEOtension(MyN), (MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             End If
 
 

@@ -44,7 +44,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' Z is measured down from this surface, so with a surface at 100.0 and Z = 3.5 the
             ' soil elevation is 96.5.
-            ZZpile = Y_Surface(jL1, HP.X, DS.Stages(jL1))
+            ZZpile = ModMain.Y_Surface(jL1, HP.X, DS.Stages(jL1))
             Dim fr_soil(j2) As Double
 
             For j1 = 0 To j2
@@ -162,7 +162,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
             Next
 
-            ZZpile = Y_Surface(jL1, HP.X, DS.Stages(jL1))
+            ZZpile = ModMain.Y_Surface(jL1, HP.X, DS.Stages(jL1))
             Dim fr_soil(j2) As Double
 
             For j1 = 0 To j2
@@ -285,11 +285,11 @@ Partial Module MOD_PileSettlementAnalysis
             ' sections where IsTampered is set.
             ripi = (y - HP.Li(j).Li) / HP.Li(j).dL
             If HP.Li(j).IsTampered Then
-                Return NonHelicalSections(HP.Li(j).NonHelicalIndex).getPerimeter(ripi, HP.Li(j).PreviousSection, True) * ProjectInfo.ConvDX
+                Return ModMain.NonHelicalSections(HP.Li(j).NonHelicalIndex).getPerimeter(ripi, HP.Li(j).PreviousSection, True) * ProjectInfo.ConvDX
             Else
                 ' The perimeter is scaled by ConvDX in both branches, so callers get it in project
                 ' units.
-                Return NonHelicalSections(HP.Li(j).NonHelicalIndex).getPerimeter() * ProjectInfo.ConvDX
+                Return ModMain.NonHelicalSections(HP.Li(j).NonHelicalIndex).getPerimeter() * ProjectInfo.ConvDX
             End If
         End Function
         Public Function setSoilDisplacedVolumeV(ByRef STRP, ByRef index, isPlugged, ByRef ProjectInfo)
@@ -316,9 +316,9 @@ Partial Module MOD_PileSettlementAnalysis
             If HP.Li(j).IsTampered Then
                 ' Sections where IsTampered is set receive dL and the previous section, not the
                 ' position ripi.
-                Return NonHelicalSections(HP.Li(j).NonHelicalIndex).getOmega(True, HP.Li(j).PreviousSection, HP.Li(j).dL)
+                Return ModMain.NonHelicalSections(HP.Li(j).NonHelicalIndex).getOmega(True, HP.Li(j).PreviousSection, HP.Li(j).dL)
             Else
-                Return NonHelicalSections(HP.Li(j).NonHelicalIndex).getOmega()
+                Return ModMain.NonHelicalSections(HP.Li(j).NonHelicalIndex).getOmega()
             End If
 
         End Function
@@ -338,7 +338,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If (MyL1 >= 0) Then Ko = MyB.Ko(MyL1)
                     If SPTindex >= 0 And H.Soil_EstimateOCR_FromSPT Then
                         If SL1.SoilType = SoilType.SAND Or SL1.SoilType = SoilType.UNDEFINED Or SL1.SoilType = SoilType.SANDSILT Then
-                            Ko = Ko_MayneKullhawy_1982_Sands(MyOCR, SL1.FR, f_NC_SOILS:=False)
+                            Ko = MODsoils.Ko_MayneKullhawy_1982_Sands(MyOCR, SL1.FR, f_NC_SOILS:=False)
                         End If
                     End If
                 Case 1
@@ -377,7 +377,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If (MyL1 >= 0) Then Ko = MyB.Ko(MyL1)
                     If SPTindex >= 0 And H.Soil_EstimateOCR_FromSPT Then
                         If SL1.SoilType = SoilType.SAND Or SL1.SoilType = SoilType.UNDEFINED Or SL1.SoilType = SoilType.SANDSILT Then
-                            Ko = Ko_MayneKullhawy_1982_Sands(MyOCR, SL1.FR, f_NC_SOILS:=False)
+                            Ko = MODsoils.Ko_MayneKullhawy_1982_Sands(MyOCR, SL1.FR, f_NC_SOILS:=False)
                         End If
                     End If
 
@@ -397,7 +397,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If SPTindex >= 0 Then
                         If SL1.SoilType = SoilType.ROCK1 And SL1.c = 0 And H.Soil_EstimateOCR_FromSPT Then
                             'potrei usare anche le formule di CALTRANS cosi avrei anche Ko
-                            Ko = Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, [Project3D].GeneralInfo, SPT_is_REFUSAL:=False)
+                            Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, [Project3D].GeneralInfo, SPT_is_REFUSAL:=False)
                         End If
 
                     End If
@@ -452,7 +452,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                                 If SL1.SoilType = SoilType.ROCK1 And SL1.c = 0 And H.Soil_EstimateOCR_FromSPT Then
                                     'potrei usare anche le formule di CALTRANS cosi avrei anche Ko
-                                    Ko = Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, [Project3D].GeneralInfo, SPT_is_REFUSAL:=False)
+                                    Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, [Project3D].GeneralInfo, SPT_is_REFUSAL:=False)
                                 End If
                             End If
                         End If

@@ -58,13 +58,13 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim GrDepth As Double
                 .Add_SimpleText("Basic description of shaft and cylinder body strength calculations, stage: " & MyN)
                 If HP.ShaftIsGrouted = True Then
-                    .Add_SimpleEqual("Pile is grouted, grout diameter specified as D", "grout", Math.Round(HP.ShaftGroutDiameter, Project3D.GeneralInfo.RoundDX), Project3D.GeneralInfo.UnitD)
+                    .Add_SimpleEqual("Pile is grouted, grout diameter specified as D", "grout", Math.Round(HP.ShaftGroutDiameter, MOD_3D_Project.Project3D.GeneralInfo.RoundDX), MOD_3D_Project.Project3D.GeneralInfo.UnitD)
                     ' Grout counts as external, and uses the concrete interface, only when it is
                     ' wider than the pile. Otherwise the steel interface is kept.
                     If HP.ShaftGroutDiameter > HS.Dp Then
-                        .Add_SimpleEqual("Pile is grouted externally since grout diameter is greater than pile size D", "pile", Math.Round(HS.Dp, Project3D.GeneralInfo.RoundDX), Project3D.GeneralInfo.UnitD)
+                        .Add_SimpleEqual("Pile is grouted externally since grout diameter is greater than pile size D", "pile", Math.Round(HS.Dp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX), MOD_3D_Project.Project3D.GeneralInfo.UnitD)
                         If HP.ShaftGroutLimitLength = True Then
-                            .Add_SimpleEqual("Grout column extends from tip of pile to L", "limit.grout", Math.Round(HP.ShaftGrout_Offset, 3), Project3D.GeneralInfo.UnitL & ", from bottom.")
+                            .Add_SimpleEqual("Grout column extends from tip of pile to L", "limit.grout", Math.Round(HP.ShaftGrout_Offset, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitL & ", from bottom.")
                         End If
                         bUsesGroutAdhesion = True
                     End If
@@ -109,8 +109,8 @@ Partial Module MOD_PileSettlementAnalysis
                 Select Case HA.MyTB.Adhesion_Mode
                     Case 0
                         .Add_SimpleText("By using a tri-linear approach similar to API, where:")
-                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.1", Math.Round(HA.MyTB.aC1, 3), " when c is smaller than c= " & Math.Round(HA.MyTB.Clim1, Project3D.GeneralInfo.RoundF) & GeneralInfo().UnitS)
-                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.2", Math.Round(HA.MyTB.aC2, 3), " when c is greater than c= " & Math.Round(HA.MyTB.Clim2, Project3D.GeneralInfo.RoundF) & GeneralInfo().UnitS)
+                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.1", Math.Round(HA.MyTB.aC1, 3), " when c is smaller than c= " & Math.Round(HA.MyTB.Clim1, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitS)
+                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.2", Math.Round(HA.MyTB.aC2, 3), " when c is greater than c= " & Math.Round(HA.MyTB.Clim2, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitS)
                         .Add_SimpleText("A linear interpolation is assumed for intermediate values")
                     Case 1
                         .Add_SimpleEqual(GREEK_ALPHA, "c.single", Math.Round(HA.MyTB.Cmult, 3), " single factor for all soil types that have a cohesive component.")
@@ -118,10 +118,10 @@ Partial Module MOD_PileSettlementAnalysis
                         ' myFoo is only written into the report text. The adhesion value itself
                         ' comes from TB_AdhesionTB.
                         Dim myFoo As Double = 1.12 '1.12 tons per square feet Imperial unit...
-                        If GeneralInfo().UnitSystem = 2 Then myFoo = 56.2 'kPa adjusts for PSF (from FHWA papers)
-                        If GeneralInfo().UnitSystem > 2 Then myFoo = Math.Round(56.2 * UnitConvert(1).S / UnitConvert(GeneralInfo().UnitSystem - 1).S, Project3D.GeneralInfo.RoundF + 1)
+                        If MOD_3D_Project.GeneralInfo().UnitSystem = 2 Then myFoo = 56.2 'kPa adjusts for PSF (from FHWA papers)
+                        If MOD_3D_Project.GeneralInfo().UnitSystem > 2 Then myFoo = Math.Round(56.2 * UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
                         .Add_SimpleText("Alternative FHWA GEC 4 approach assumed, with hyperbolic method where:")
-                        .Add_TwoParameterFraction(GREEK_ALPHA, "c.Hyperbolic", myFoo & GeneralInfo().UnitS, "", "c or S", "u", " adhesion factor, per FHWA GEC 4", " ")
+                        .Add_TwoParameterFraction(GREEK_ALPHA, "c.Hyperbolic", myFoo & MOD_3D_Project.GeneralInfo().UnitS, "", "c or S", "u", " adhesion factor, per FHWA GEC 4", " ")
                         .Add_SimpleText("But maximum factor is limited to 3.5")
 
                     Case 8
@@ -183,7 +183,7 @@ Partial Module MOD_PileSettlementAnalysis
                     dpp = GrDepth / STRP.D_Shaft(a)
                     ' q0 stays 1 when c is zero or negative, so the cohesion term adds nothing
                     ' from c(a)*q0 alone.
-                    If STRP.c(a) > 0 Then q0 = Tieback.TB_AdhesionTB(HA.MyTB, STRP.c(a), STRP.SVeff(a), dpp, HP.PileInstallMethod)
+                    If STRP.c(a) > 0 Then q0 = MOD_Tiebacks.Tieback.TB_AdhesionTB(HA.MyTB, STRP.c(a), STRP.SVeff(a), dpp, HP.PileInstallMethod)
                     ' Cylinder strength is soil-on-soil, so it uses the full friction angle. No
                     ' interface factor, multiplier or disturbance factor is applied to it.
                     STRP.tf_cylinder(a) = q_norm(a) * Math.Tan(STRP.fr(a) * Math.PI / 180) + STRP.c(a) * q0
@@ -364,7 +364,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Select Case HA.LimitShaftResistanceMode
                     Case 1
                         'Limit is based on FHWA figures provide in Figure 10-1 and 10-4 of GEC 4
-                        Dim UK As Double = MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS.FHWA_1999_qsMaxSands(GeneralInfo())
+                        Dim UK As Double = MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS.FHWA_1999_qsMaxSands(MOD_3D_Project.GeneralInfo())
                         Dim tempValue As Double
 
                         For kl = 0 To STRP.tf_shaft.GetUpperBound(0)

@@ -330,14 +330,14 @@ Partial Module MOD_PileSettlementAnalysis
             If HP.MyFins.Count > 0 Then
                 Dim LPILE As Double = HP.GetLength
 
-                For Each FINO As PileFinArrangement In HP.MyFins
+                For Each FINO As MOD_PileFins.PileFinArrangement In HP.MyFins
 
-                    Dim iNAGRANG2 As Integer = PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, FINO.CONFIG_TAG)
+                    Dim iNAGRANG2 As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, FINO.CONFIG_TAG)
                     ' Arrangements whose tag finds no configuration are skipped.
                     If iNAGRANG2 >= 0 Then
-                        Dim MyFIN As PileFinConfiguration = Project3D.PileFinConfigs(iNAGRANG2).Clone(True)
+                        Dim MyFIN As MOD_PileFins.PileFinConfiguration = MOD_3D_Project.Project3D.PileFinConfigs(iNAGRANG2).Clone(True)
                         Dim LFINSTART As Double = FINO.GetLstart(LPILE, 0)
-                        Dim _Ltot As Double = MyFIN.GetLength(Project3D.GeneralInfo.ConvDX)
+                        Dim _Ltot As Double = MyFIN.GetLength(MOD_3D_Project.Project3D.GeneralInfo.ConvDX)
                         Dim LFINSTOP As Double = LFINSTART + _Ltot
                         If LFINSTART >= 0 Then
                             Dim ns2 As Integer = SP.X.GetUpperBound(0)
@@ -350,9 +350,9 @@ Partial Module MOD_PileSettlementAnalysis
 
                                     ' DP = 0 makes this the fin depth alone, which is then
                                     ' converted with ConvDX.
-                                    Dim DPE As Double = GetFinEffectiveDepthAtPosition(MyFIN, L, FINO, Project3D.GeneralInfo, 0, LPILE)
+                                    Dim DPE As Double = GetFinEffectiveDepthAtPosition(MyFIN, L, FINO, MOD_3D_Project.Project3D.GeneralInfo, 0, LPILE)
 
-                                    DPE = DPE * Project3D.GeneralInfo.ConvDX
+                                    DPE = DPE * MOD_3D_Project.Project3D.GeneralInfo.ConvDX
                                     yW = SP.yWidth(i)
 
                                     ' Fins add their depth on both sides, so a 0.1 fin on a 0.3
@@ -446,12 +446,12 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
                 Next
 
-                SP.D_Shaft(i) = Project3D.StoneColumnSections.Item(HP.Li(iSection).NonHelicalIndex).D
+                SP.D_Shaft(i) = MOD_3D_Project.Project3D.StoneColumnSections.Item(HP.Li(iSection).NonHelicalIndex).D
 
                 Dim r As Single = (L - HP.Li(iSection).Li) / HP.Li(iSection).dL
 
                 If HP.Li(iSection).IsTampered Then
-                    SP.D_Shaft(i) = Project3D.StoneColumnSections.Item(HP.Li(iSection).NonHelicalIndex).getDside(r, HP.Li(iSection).PreviousSection, True)
+                    SP.D_Shaft(i) = MOD_3D_Project.Project3D.StoneColumnSections.Item(HP.Li(iSection).NonHelicalIndex).getDside(r, HP.Li(iSection).PreviousSection, True)
                 End If
 
             Next
@@ -465,7 +465,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' Stone columns are round, so both plan widths are D. Every column adds one entry,
             ' which keeps the lists aligned with NonHelicalIndex.
-            For Each SC As StoneColumn In Project3D.StoneColumnSections
+            For Each SC As StoneColumn In MOD_3D_Project.Project3D.StoneColumnSections
                 Hs.Add(SC.D)
                 Bs.Add(SC.D)
             Next
@@ -518,12 +518,12 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub Set_Dshaft_AtStressPoints(ByRef SP As MOD_HelicalPileResults.StressPoint, ByRef H As Helical_Anchor, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, OptIncludeExternalRC As Boolean, OptConsiderFINS As Boolean)
 
 
-            Dim MyFIN As PileFinConfiguration = Nothing
+            Dim MyFIN As MOD_PileFins.PileFinConfiguration = Nothing
             ' Fins are looked up only when the anchor has them and the caller asks for them.
             ' Otherwise every point gets D_FINS = 0 and square widths equal to D_Shaft.
             If H.HasFins And OptConsiderFINS Then
-                Dim iNAGRANG As Integer = PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
-                MyFIN = Project3D.PileFinConfigs(iNAGRANG)
+                Dim iNAGRANG As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                MyFIN = MOD_3D_Project.Project3D.PileFinConfigs(iNAGRANG)
             End If
 
             If MyFIN Is Nothing Then

@@ -44,15 +44,15 @@ Partial Module MOD_PileSettlementAnalysis
                 ' For a belled pile, area and diameter take the larger of the bell and the last
                 ' section, so a bell smaller than the shaft never reduces them. The last entry of
                 ' SP.Li is the tip section, so SP.Li must not be empty.
-                HRES.MyTipPlate.Ah = Math.Max(Math.PI * SP.BelledDiam ^ 2 / 4, CDbl(NonHelicalSections(SP.Li.Item(SP.Li.Count - 1).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged) * (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)))
-                HRES.MyTipPlate.D = Math.Max(SP.BelledDiam * MOD_3D_Project.GeneralInfo.ConvLD, CDbl(NonHelicalSections(SP.Li.Item(SP.Li.Count - 1).NonHelicalIndex).getDside))
+                HRES.MyTipPlate.Ah = Math.Max(Math.PI * SP.BelledDiam ^ 2 / 4, CDbl(ModMain.NonHelicalSections(SP.Li.Item(SP.Li.Count - 1).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged) * (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)))
+                HRES.MyTipPlate.D = Math.Max(SP.BelledDiam * MOD_3D_Project.GeneralInfo.ConvLD, CDbl(ModMain.NonHelicalSections(SP.Li.Item(SP.Li.Count - 1).NonHelicalIndex).getDside))
             Else
                 If SP.PileInstallMethod = 2 And SP.PileTipIsPlugged Then
-                    HRES.MyTipPlate.Ah = NonHelicalSections(SP.Li.Item(SP.Li.Count - 1).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged) * (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
+                    HRES.MyTipPlate.Ah = ModMain.NonHelicalSections(SP.Li.Item(SP.Li.Count - 1).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged) * (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
                 Else
-                    HRES.MyTipPlate.Ah = NonHelicalSections(SP.Li.Item(SP.Li.Count - 1).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged) * (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
+                    HRES.MyTipPlate.Ah = ModMain.NonHelicalSections(SP.Li.Item(SP.Li.Count - 1).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged) * (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
                 End If
-                HRES.MyTipPlate.D = NonHelicalSections(SP.Li.Item(SP.Li.Count - 1).NonHelicalIndex).getDside
+                HRES.MyTipPlate.D = ModMain.NonHelicalSections(SP.Li.Item(SP.Li.Count - 1).NonHelicalIndex).getDside
             End If
 
             ' SP is given the same tip geometry as HRES. The plate object is created on first use.
@@ -80,7 +80,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' Gammaf must be non-zero.
                 HRES.MyTipPlate.CAPGEO(MyN) = HRES.MyTipPlate.CAPGEOULT(MyN) / Gammaf
-                HRES.MyTipPlate.MyXML(MyN).Add_TwoParameterFractionExtended("Qtip", "Comp.DES", "Q", "Comp.ULT", "", GREEK_GAMMA, "Bearing", "", Math.Round(HRES.MyTipPlate.CAPGEO(MyN), Project3D.GeneralInfo.RoundF), MOD_3D_Project.GeneralInfo.UnitF, Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN), Project3D.GeneralInfo.RoundF), 0, 0, Math.Round(Gammaf, 3))
+                HRES.MyTipPlate.MyXML(MyN).Add_TwoParameterFractionExtended("Qtip", "Comp.DES", "Q", "Comp.ULT", "", GREEK_GAMMA, "Bearing", "", Math.Round(HRES.MyTipPlate.CAPGEO(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.GeneralInfo.UnitF, Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 0, 0, Math.Round(Gammaf, 3))
             Else
                 ' With tip resistance excluded, both values are zero, so the factors below leave
                 ' them at zero.
@@ -105,7 +105,7 @@ Partial Module MOD_PileSettlementAnalysis
                     HRES.MyTipPlate.CAPGEOULT(MyN) *= MyM1
                     HRES.MyTipPlate.CAPGEOULT_TENS(MyN) *= MyM2
                     'user adjustment to geotechnical resistance
-                    HRES.MyTipPlate.MyXML(MyN).Add_TwoParameterMultiply("Qtip", "Comp.ULT", Math.Round(tMyCapGeo, Project3D.GeneralInfo.RoundF), "", "M", "D.Comp", Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                    HRES.MyTipPlate.MyXML(MyN).Add_TwoParameterMultiply("Qtip", "Comp.ULT", Math.Round(tMyCapGeo, MOD_3D_Project.Project3D.GeneralInfo.RoundF), "", "M", "D.Comp", Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 End If
             ElseIf HA.ConsiderDisturbanceEffects Then
                 ' Disturbance factors apply only when no custom tip response is set. Entry 0 is
@@ -128,7 +128,7 @@ Partial Module MOD_PileSettlementAnalysis
                         HRES.MyTipPlate.CAPGEOULT(MyN) *= MyM1
                         HRES.MyTipPlate.CAPGEOULT_TENS(MyN) *= MyM2
                         'user adjustment to geotechnical resistance
-                        HRES.MyTipPlate.MyXML(MyN).Add_TwoParameterMultiply("Qtip", "Comp.ULT", Math.Round(tMyCapGeo, Project3D.GeneralInfo.RoundF), "", "M", "D.Comp", Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                        HRES.MyTipPlate.MyXML(MyN).Add_TwoParameterMultiply("Qtip", "Comp.ULT", Math.Round(tMyCapGeo, MOD_3D_Project.Project3D.GeneralInfo.RoundF), "", "M", "D.Comp", Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                     End If
                 End If
             End If
@@ -136,7 +136,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' product first, so it shows the reduced value.
             If PREDUCTION <> 1 Then
                 HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("Reduction on bearing resistance applied " & GREEK_PHI, "bearing", Math.Round(PREDUCTION, 3), " (possibly group effects)")
-                HRES.MyTipPlate.MyXML(MyN).Add_TwoParameterMultiply("Qtip", "Comp.ult", GREEK_PHI, "bearing", "Qtip", "Comp.ult", Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN) * PREDUCTION, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                HRES.MyTipPlate.MyXML(MyN).Add_TwoParameterMultiply("Qtip", "Comp.ult", GREEK_PHI, "bearing", "Qtip", "Comp.ult", Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN) * PREDUCTION, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 HRES.MyTipPlate.CAPGEOULT(MyN) *= PREDUCTION
                 HRES.MyTipPlate.CAPGEOULT_TENS(MyN) *= PREDUCTION
             End If

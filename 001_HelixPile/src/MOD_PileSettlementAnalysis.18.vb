@@ -77,18 +77,18 @@ Partial Module MOD_PileSettlementAnalysis
                 If SP.IsHelical Then
                     ' Tip area of a helical pile is the full shaft circle of Dp, converted by
                     ' ConvDX before squaring.
-                    HRES.MyTipPlate.Ah = Math.PI / 4 * (H.Dp * GeneralInfo.ConvDX) ^ 2
+                    HRES.MyTipPlate.Ah = Math.PI / 4 * (H.Dp * MOD_3D_Project.GeneralInfo.ConvDX) ^ 2
                     HRES.MyTipPlate.D = H.Dp
                 Else
                     If HP.UseBelledCaisson Then
                         ' Belled caisson: the larger of the bell and the section's bearing area
                         ' and diameter governs.
-                        HRES.MyTipPlate.Ah = Math.Max(Math.PI * HP.BelledDiam ^ 2 / 4, CDbl(NonHelicalSections(SP.Li(SP.Li.Count - 1).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged) * (GeneralInfo.ConvDX ^ 2)))
-                        HRES.MyTipPlate.D = Math.Max(HP.BelledDiam, CDbl(NonHelicalSections(SP.Li(SP.Li.Count - 1).NonHelicalIndex).getDside))
+                        HRES.MyTipPlate.Ah = Math.Max(Math.PI * HP.BelledDiam ^ 2 / 4, CDbl(ModMain.NonHelicalSections(SP.Li(SP.Li.Count - 1).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged) * (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)))
+                        HRES.MyTipPlate.D = Math.Max(HP.BelledDiam, CDbl(ModMain.NonHelicalSections(SP.Li(SP.Li.Count - 1).NonHelicalIndex).getDside))
                     Else
                         ' The last entry of SP.Li is the tip segment, so SP.Li must not be empty.
-                        HRES.MyTipPlate.Ah = NonHelicalSections(SP.Li(SP.Li.Count - 1).NonHelicalIndex).getAbearing(HP.PileTipIsPlugged) * (GeneralInfo.ConvDX ^ 2)
-                        HRES.MyTipPlate.D = NonHelicalSections(SP.Li(SP.Li.Count - 1).NonHelicalIndex).getDside
+                        HRES.MyTipPlate.Ah = ModMain.NonHelicalSections(SP.Li(SP.Li.Count - 1).NonHelicalIndex).getAbearing(HP.PileTipIsPlugged) * (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
+                        HRES.MyTipPlate.D = ModMain.NonHelicalSections(SP.Li(SP.Li.Count - 1).NonHelicalIndex).getDside
                     End If
                 End If
 
@@ -110,7 +110,7 @@ Partial Module MOD_PileSettlementAnalysis
                         HRES.MyTipPlate.MyXML(MyN).Add_SimpleEqual("AASHTO Safety factor on bearing " & GREEK_GAMMA, "bearing", Math.Round(GammaGeneral, 3), " soil " & MyTempSoil.Name)
                     End If
                     HRES.MyTipPlate.CAPGEO(MyN) = HRES.MyTipPlate.CAPGEOULT(MyN) / GammaGeneral
-                    HRES.MyTipPlate.MyXML(MyN).Add_TwoParameterFractionExtended("Qtip", "Comp.DES", "Q", "Comp.ULT", "", GREEK_GAMMA, "Bearing", "", Math.Round(HRES.MyTipPlate.CAPGEO(MyN), Project3D.GeneralInfo.RoundF), GeneralInfo.UnitF, Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN), Project3D.GeneralInfo.RoundF), 0, 0, Math.Round(GammaGeneral, 3))
+                    HRES.MyTipPlate.MyXML(MyN).Add_TwoParameterFractionExtended("Qtip", "Comp.DES", "Q", "Comp.ULT", "", GREEK_GAMMA, "Bearing", "", Math.Round(HRES.MyTipPlate.CAPGEO(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.GeneralInfo.UnitF, Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 0, 0, Math.Round(GammaGeneral, 3))
 
                     QDES = QDES + HRES.MyTipPlate.CAPGEO(MyN)
                 Else
@@ -185,7 +185,7 @@ Partial Module MOD_PileSettlementAnalysis
                                 ' ConvDX 1 needs a distance of 2.5 or more.
                                 If H.Nhelix + HexternalIsCounted > 1 AndAlso Math.Sqrt((SP.MyPlates(CheckPlateAcutual).X - SP.MyPlates(CheckPlateAcutual - 1).X) ^ 2 +
                                      (SP.MyPlates(CheckPlateAcutual).Y - SP.MyPlates(CheckPlateAcutual - 1).Y) ^ 2 +
-                                     (SP.MyPlates(CheckPlateAcutual).Z - SP.MyPlates(CheckPlateAcutual - 1).Z) ^ 2) >= 2.5 * SP.MyPlates(CheckPlateAcutual).D * Project3D.GeneralInfo.ConvDX Then
+                                     (SP.MyPlates(CheckPlateAcutual).Z - SP.MyPlates(CheckPlateAcutual - 1).Z) ^ 2) >= 2.5 * SP.MyPlates(CheckPlateAcutual).D * MOD_3D_Project.Project3D.GeneralInfo.ConvDX Then
                                     IsComp_SecondaryPlateLine = True
                                 End If
                             End If
@@ -201,7 +201,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                         If IsExternalPlate = True Then
                             ' External plate area comes from RC.A converted to area units.
-                            temparea1 = H.RC.A * (Project3D.GeneralInfo.ConvDX ^ 2)
+                            temparea1 = H.RC.A * (MOD_3D_Project.Project3D.GeneralInfo.ConvDX ^ 2)
                         Else
                             temparea1 = H.MyPlates(j).AhelixEffective
                         End If
@@ -209,15 +209,15 @@ Partial Module MOD_PileSettlementAnalysis
                         ' Grout loss is computed twice. The tension offset is -Dh·ConvDX/0.5, i.e.
                         ' two plate diameters. Example: Dh 1 and ConvDX 1 give -2.
                         dblInstallationReductionFactor = SP.AreaLossDueToShaftGrout(H, HRES.MyPlates(CheckPlateAcutual), 0) 'FIRST APPLY FOR COMPRESSION
-                        dblInstallationReductionFactorTENS = SP.AreaLossDueToShaftGrout(H, HRES.MyPlates(CheckPlateAcutual), -H.MyPlates(j).Dh * GeneralInfo.ConvDX / 0.5) 'and THEN FOR TENSION
+                        dblInstallationReductionFactorTENS = SP.AreaLossDueToShaftGrout(H, HRES.MyPlates(CheckPlateAcutual), -H.MyPlates(j).Dh * MOD_3D_Project.GeneralInfo.ConvDX / 0.5) 'and THEN FOR TENSION
 
-                        HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleEqual("A", "PL1." & CStr(CheckPlateAcutual + 1), Math.Round(temparea1, 3), Project3D.GeneralInfo.UnitL & "2, defined plate area.")
+                        HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleEqual("A", "PL1." & CStr(CheckPlateAcutual + 1), Math.Round(temparea1, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitL & "2, defined plate area.")
                         ' A compression loss reduces temparea1 itself, so that reduced area is
                         ' also the tension base and the stored Ah.
                         If dblInstallationReductionFactor > 0 Then
-                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleEqual("A", "L.Grout", Math.Round(dblInstallationReductionFactor, 3), Project3D.GeneralInfo.UnitL & "2, area lost due to grout column.")
+                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleEqual("A", "L.Grout", Math.Round(dblInstallationReductionFactor, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitL & "2, area lost due to grout column.")
                             temparea1 -= dblInstallationReductionFactor
-                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterSubtract("A", "PL1." & CStr(CheckPlateAcutual + 1), "A", "PL1." & CStr(CheckPlateAcutual + 1), "A", "L.Grout", Math.Round(temparea1, 3), Project3D.GeneralInfo.UnitL & "2, effective plate area.")
+                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterSubtract("A", "PL1." & CStr(CheckPlateAcutual + 1), "A", "PL1." & CStr(CheckPlateAcutual + 1), "A", "L.Grout", Math.Round(temparea1, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitL & "2, effective plate area.")
                         End If
 
                         'for tension
@@ -225,9 +225,9 @@ Partial Module MOD_PileSettlementAnalysis
                         ' A separate tension loss applies only when compression lost nothing, and
                         ' the area is floored at zero.
                         If dblInstallationReductionFactorTENS > 0 And dblInstallationReductionFactor = 0 Then
-                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleEqual("A", "L.Grout", Math.Round(dblInstallationReductionFactorTENS, 3), Project3D.GeneralInfo.UnitL & "2, area lost due to grout column.")
+                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleEqual("A", "L.Grout", Math.Round(dblInstallationReductionFactorTENS, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitL & "2, area lost due to grout column.")
                             dblPlateEffectiveArea = Math.Max(temparea1 - dblInstallationReductionFactorTENS, 0) 'only for tension
-                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterSubtract("A", "PL1." & CStr(CheckPlateAcutual + 1), "A.T", "PL1." & CStr(CheckPlateAcutual + 1), "A", "L.Grout", Math.Round(dblPlateEffectiveArea, 3), Project3D.GeneralInfo.UnitL & "2, effective plate area for tension.")
+                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterSubtract("A", "PL1." & CStr(CheckPlateAcutual + 1), "A.T", "PL1." & CStr(CheckPlateAcutual + 1), "A", "L.Grout", Math.Round(dblPlateEffectiveArea, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitL & "2, effective plate area for tension.")
                         End If
 
                         'Helical plates, both compression and tension:
@@ -310,40 +310,40 @@ Partial Module MOD_PileSettlementAnalysis
                             Dim CAPendsB4 As Double = HRES.MyPlates(CheckPlateAcutual).CAPGEOULT_TENS(MyN)
                             HRES.MyPlates(CheckPlateAcutual).CAPGEOULT(MyN) *= ccsTemp
                             HRES.MyPlates(CheckPlateAcutual).CAPGEOULT_TENS(MyN) *= ccsTempTENS
-                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterMultiply("Q", "PL." & CStr(CheckPlateAcutual + 1) & ".ULT.Comp", Math.Round(CAPcompB4, Project3D.GeneralInfo.RoundF), "", "M", "D.Comp", Math.Round(HRES.MyPlates(CheckPlateAcutual).CAPGEOULT(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
-                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterMultiply("Q", "PL." & CStr(CheckPlateAcutual + 1) & "ULT.Tension", Math.Round(CAPendsB4, Project3D.GeneralInfo.RoundF), "", "M", "D.Tension", Math.Round(HRES.MyPlates(CheckPlateAcutual).CAPGEOULT_TENS(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterMultiply("Q", "PL." & CStr(CheckPlateAcutual + 1) & ".ULT.Comp", Math.Round(CAPcompB4, MOD_3D_Project.Project3D.GeneralInfo.RoundF), "", "M", "D.Comp", Math.Round(HRES.MyPlates(CheckPlateAcutual).CAPGEOULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
+                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterMultiply("Q", "PL." & CStr(CheckPlateAcutual + 1) & "ULT.Tension", Math.Round(CAPendsB4, MOD_3D_Project.Project3D.GeneralInfo.RoundF), "", "M", "D.Tension", Math.Round(HRES.MyPlates(CheckPlateAcutual).CAPGEOULT_TENS(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
 
                             QDES_PLATE *= ccsTemp
                             TenDES_PLATE = TenDisturbed_PLATE * ccsTempTENS
                         End If
                         'for both compression and tension, depending on direction, use either the tension or compression structural capacity
                         HRES.MyPlates(CheckPlateAcutual).CAPSTR(MyN) = H.MyPlates(j).Qs
-                        HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleEqual("Qstr", "ULT.PL" & CStr(CheckPlateAcutual + 1), Math.Round(HRES.MyPlates(CheckPlateAcutual).CAPSTR(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " structural plate capacity")
+                        HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleEqual("Qstr", "ULT.PL" & CStr(CheckPlateAcutual + 1), Math.Round(HRES.MyPlates(CheckPlateAcutual).CAPSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " structural plate capacity")
                         dblCorrosionFactor = AdjustPlateSTR_ForCorrosionLoss(MyN, HRES, H.MyPlates(j))
                         If dblCorrosionFactor <> 1 Then
                             HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleEqual(GREEK_PHI, "Corrosion", Math.Round(dblCorrosionFactor, 3), " adjustment factor due to corrosion loss")
                             HRES.MyPlates(CheckPlateAcutual).CAPSTR(MyN) *= dblCorrosionFactor
-                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterMultiply("Qstr", "ULT.PL" & CStr(CheckPlateAcutual + 1), GREEK_PHI, "Corrosion", "Qstr", "ULT.PL" & CStr(CheckPlateAcutual + 1), Math.Round(HRES.MyPlates(CheckPlateAcutual).CAPSTR(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " structural plate capacity")
+                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterMultiply("Qstr", "ULT.PL" & CStr(CheckPlateAcutual + 1), GREEK_PHI, "Corrosion", "Qstr", "ULT.PL" & CStr(CheckPlateAcutual + 1), Math.Round(HRES.MyPlates(CheckPlateAcutual).CAPSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " structural plate capacity")
                         End If
 
                         ' Compression is the lower of the geotechnical and structural capacities.
                         QDES_PLATE = Math.Min(QDES_PLATE, H.MyPlates(j).Qs)
-                        HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterMinComma("Ultimate Plate Capacity Qcomp", "ULT.Crit", "Qstr", "ULT.PL" & CStr(CheckPlateAcutual + 1), "Q", "ULT.PL." & CStr(CheckPlateAcutual + 1) & ".Comp", Math.Round(QDES_PLATE, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                        HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterMinComma("Ultimate Plate Capacity Qcomp", "ULT.Crit", "Qstr", "ULT.PL" & CStr(CheckPlateAcutual + 1), "Q", "ULT.PL." & CStr(CheckPlateAcutual + 1) & ".Comp", Math.Round(QDES_PLATE, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
 
                         'Uplift cone resistance
                         If HA.UpliftConeMethod >= 0 AndAlso j = H.Nhelix - 1 Then 'no need to repeat for every plate
                             HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleText("Examine cone weight resistance for top plate:")
                             dblUplift_CONE_RESISTANCE = ConeWedgeWeightResistance(HRES.MyPlates(CheckPlateAcutual), HP, DS1, MyN, MySoils, tempUserCode, HA, P3)
                             If HA.UpliftDiameterMethod > 0 Then HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleText("Cone size limited to " & HA.UpliftDiameterLimit & " times plate diameters.")
-                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleEqual("Q", "ULT.CONE.TENSION", Math.Round(dblUplift_CONE_RESISTANCE, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " cone resistance")
+                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_SimpleEqual("Q", "ULT.CONE.TENSION", Math.Round(dblUplift_CONE_RESISTANCE, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " cone resistance")
                             'reduce the plate capacity if it is larger than the cone capacity due to overlapping
                             If dblUplift_CONE_RESISTANCE < TenDES_PLATE Then HRES.MyPlates(CheckPlateAcutual).CAPGEOULT_TENS(MyN) = dblUplift_CONE_RESISTANCE
                             TenDES_PLATE = Math.Min(TenDES_PLATE, dblUplift_CONE_RESISTANCE)
-                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterMinComma("Q", "ULT.PL." & CStr(CheckPlateAcutual + 1) & ".Tension", "Q", "ULT.PL." & CStr(CheckPlateAcutual + 1) & ".Tension", "Q", "ULT.CONE.TENSION", Math.Round(TenDES_PLATE, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " min.")
+                            HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterMinComma("Q", "ULT.PL." & CStr(CheckPlateAcutual + 1) & ".Tension", "Q", "ULT.PL." & CStr(CheckPlateAcutual + 1) & ".Tension", "Q", "ULT.CONE.TENSION", Math.Round(TenDES_PLATE, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " min.")
                         End If
                         TenDES_PLATE = Math.Min(TenDES_PLATE, H.MyPlates(j).Qs)
 
-                        HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterMinComma("Ultimate Plate Capacity Qtension", "ULT.Crit", "Qstr", "ULT.PL" & CStr(CheckPlateAcutual + 1), "Q", "ULT.PL." & CStr(CheckPlateAcutual + 1) & ".Tension", Math.Round(TenDES_PLATE, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                        HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterMinComma("Ultimate Plate Capacity Qtension", "ULT.Crit", "Qstr", "ULT.PL" & CStr(CheckPlateAcutual + 1), "Q", "ULT.PL." & CStr(CheckPlateAcutual + 1) & ".Tension", Math.Round(TenDES_PLATE, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
 
                         ' Without AASHTO definitions, GammaGeneral keeps its value from the tip
                         ' step or from GammaBearing.
@@ -354,8 +354,8 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim CompDES_PLATE As Double = QDES_PLATE / GammaGeneral
                         Dim TenDES_PLATE_circ As Double = TenDES_PLATE / GammaGeneral
 
-                        HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterFractionExtended("Design plate capacity Q", "PL." & CStr(CheckPlateAcutual + 1) & ".DES.COMP", "Qcomp", "ULT.Crit", "", GREEK_GAMMA, "Bearing.DES", "", Math.Round(CompDES_PLATE, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF, Math.Round(QDES_PLATE, Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(GammaGeneral, 3))
-                        HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterFractionExtended("Design plate capacity Q", "PL." & CStr(CheckPlateAcutual + 1) & ".DES.TENSION", "Qtension", "ULT.Crit", "", GREEK_GAMMA, "Bearing.DES", "", Math.Round(TenDES_PLATE_circ, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF, Math.Round(TenDES_PLATE, Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(GammaGeneral, 3))
+                        HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterFractionExtended("Design plate capacity Q", "PL." & CStr(CheckPlateAcutual + 1) & ".DES.COMP", "Qcomp", "ULT.Crit", "", GREEK_GAMMA, "Bearing.DES", "", Math.Round(CompDES_PLATE, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF, Math.Round(QDES_PLATE, MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(GammaGeneral, 3))
+                        HRES.MyPlates(CheckPlateAcutual).MyXML(MyN).Add_TwoParameterFractionExtended("Design plate capacity Q", "PL." & CStr(CheckPlateAcutual + 1) & ".DES.TENSION", "Qtension", "ULT.Crit", "", GREEK_GAMMA, "Bearing.DES", "", Math.Round(TenDES_PLATE_circ, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF, Math.Round(TenDES_PLATE, MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(GammaGeneral, 3))
 
                         HRES.MyPlates(CheckPlateAcutual).CAPGEO(MyN) = CompDES_PLATE
                         HRES.MyPlates(CheckPlateAcutual).CAPGEO_TENS(MyN) = TenDES_PLATE_circ

@@ -142,7 +142,7 @@ Partial Module MOD_PileSettlementAnalysis
             If SP.IsHelical Then
                 SP.GeneratePlatePositions(False)
                 ' Plate count comes from HelicalAnchors, not SP.MyPlates.
-                IPLATES = HelicalAnchors(SP.Index).GetNumberOfPlates - 1
+                IPLATES = ModMain.HelicalAnchors(SP.Index).GetNumberOfPlates - 1
 
             End If
             ' Read before the results are resized to a single stage, so unbraced lengths still see
@@ -171,7 +171,7 @@ Partial Module MOD_PileSettlementAnalysis
                                               Optional ByRef PRED_Axial As Double = 1, Optional ByRef PRED_SIDE As Double = 1)
 
 
-            Dim TB As Tieback
+            Dim TB As MOD_Tiebacks.Tieback
             Dim JN As Integer = DS.Return_UserCodeIndex
             Dim tSoilCase As New General_SoilCode
             tSoilCase.ResetCases(0)
@@ -224,7 +224,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
                 If HA.BearingCapEquation = 3 Then
                     ' Also rejects an index past the end, and an empty CPT list.
-                    If DS.CPTindex < 0 Or DS.CPTindex > Project3D.CPTlogs.Count - 1 Or Project3D.CPTlogs.Count = 0 Then
+                    If DS.CPTindex < 0 Or DS.CPTindex > MOD_3D_Project.Project3D.CPTlogs.Count - 1 Or MOD_3D_Project.Project3D.CPTlogs.Count = 0 Then
                         MsgBox("CPT Record not defined for design section: " & DS.Name &
                         ", analysis method switched to Meyerhoff/Hansen", vbOKOnly, "DeepEX: Warning")
                         MyXL.Add_SimpleText("CPT Record not defined for design section: " & DS.Name &
@@ -270,10 +270,10 @@ Partial Module MOD_PileSettlementAnalysis
                     If DS.Stages(MyN).Use_UserTiebackSTRFS Then ZW = DS.Stages(MyN).FS_TiebackSTR
                 End If
                 MyXL.Add_SimpleEqual(GREEK_ALPHA, "DES.STR", Math.Round(ZW, 3), " design stress factor for structural section.")
-                MyXL.Add_SimpleEqual("Q", "y.Shaft", Math.Round(HP(SP.Index).Qshaft, Project3D.GeneralInfo.RoundF),
-                                     Project3D.GeneralInfo.UnitF & ", shaft yield strength (without buckling)")
-                MyXL.Add_SimpleEqual("Q", "ULT.Shaft", Math.Round(HP(SP.Index).QuT, Project3D.GeneralInfo.RoundF),
-                                     Project3D.GeneralInfo.UnitF & ", shaft ultimate strength (without buckling)")
+                MyXL.Add_SimpleEqual("Q", "y.Shaft", Math.Round(HP(SP.Index).Qshaft, MOD_3D_Project.Project3D.GeneralInfo.RoundF),
+                                     MOD_3D_Project.Project3D.GeneralInfo.UnitF & ", shaft yield strength (without buckling)")
+                MyXL.Add_SimpleEqual("Q", "ULT.Shaft", Math.Round(HP(SP.Index).QuT, MOD_3D_Project.Project3D.GeneralInfo.RoundF),
+                                     MOD_3D_Project.Project3D.GeneralInfo.UnitF & ", shaft ultimate strength (without buckling)")
                 ' Ultimate structural capacity is the shaft yield strength, not QuT.
                 RES.PultSTR(MyN) = HP(SP.Index).Qshaft
                 ' Allowable structural capacity is the smaller of yield × alpha and ultimate ×
@@ -281,9 +281,9 @@ Partial Module MOD_PileSettlementAnalysis
                 ' 55.
                 RES.PallSTR(MyN) = Math.Min(HP(SP.Index).Qshaft * ZW,
                                                 HP(SP.Index).QuT * ZW * 0.5 / 0.6)
-                MyXL.Add_TwoParameterMultiply("P", "DES.CAP.STR.1", "Q", "y.Shaft", GREEK_ALPHA, "DES.STR", Math.Round(HP(SP.Index).Qshaft * ZW, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
-                MyXL.Add_TwoParameterMultiply("P", "DES.CAP.STR.2", "Q", "ULT.Shaft", "0.833 " & GREEK_ALPHA, "DES.STR", Math.Round(HP(SP.Index).QuT * ZW * 0.5 / 0.6, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " (0.833 =5/6 approximate adjustment)")
-                MyXL.Add_TwoParameterMinComma("P", "DES.CAP.STR", "P", "DES.CAP.STR.1", "P", "DES.CAP.STR.2", Math.Round(RES.PallSTR(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_TwoParameterMultiply("P", "DES.CAP.STR.1", "Q", "y.Shaft", GREEK_ALPHA, "DES.STR", Math.Round(HP(SP.Index).Qshaft * ZW, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
+                MyXL.Add_TwoParameterMultiply("P", "DES.CAP.STR.2", "Q", "ULT.Shaft", "0.833 " & GREEK_ALPHA, "DES.STR", Math.Round(HP(SP.Index).QuT * ZW * 0.5 / 0.6, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " (0.833 =5/6 approximate adjustment)")
+                MyXL.Add_TwoParameterMinComma("P", "DES.CAP.STR", "P", "DES.CAP.STR.1", "P", "DES.CAP.STR.2", Math.Round(RES.PallSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
 
                 ' Runs after the structural values are set and before the governing minimum, so
                 ' any change it makes to RES reaches Pall and Pult.

@@ -18,12 +18,12 @@ Partial Module MOD_PileSettlementAnalysis
             ' Cohesion is divided by conv. In English units, 2000 psf / 1000 = 2 ksf.
             Dim conv As Double = 1000 'initialize as English units
             If DS1.ProjectInfo.UnitSystem >= 2 Then
-                conv = GeneralInfo.ConvC
-                Dim UnitL As String = GeneralInfo.UnitL '"m" or "ft"
+                conv = MOD_3D_Project.GeneralInfo.ConvC
+                Dim UnitL As String = MOD_3D_Project.GeneralInfo.UnitL '"m" or "ft"
 
             End If
 
-            MySl = SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
+            MySl = ModMain.SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
             c = MySl.c / conv
             ' The friction angle is held in radians here and converted back to degrees, rounded to
             ' 3 places, when it is saved.
@@ -35,9 +35,9 @@ Partial Module MOD_PileSettlementAnalysis
             Catch ex As Exception
             End Try
 
-            Dim gamma_w_ft As Double = Water_UatXYZ(MyN, DS1, P.X, P.Z, 0, DS1.ProjectInfo)
+            Dim gamma_w_ft As Double = MODwater.Water_UatXYZ(MyN, DS1, P.X, P.Z, 0, DS1.ProjectInfo)
             Dim el_ft As Integer
-            Dim h As Double = Water_EL(MyN, P.X, DS1, el_ft)
+            Dim h As Double = MODwater.Water_EL(MyN, P.X, DS1, el_ft)
 
             'just integrate 2x because SAL,SCH leave the C-phi. assumption the same
             Dim Leff_tens As Double
@@ -51,11 +51,11 @@ Partial Module MOD_PileSettlementAnalysis
             ' h and gamma_w_ft must be found before this, because the effective vertical stress
             ' depends on the water level.
             Dim sigma_v_ksf As Double =
-                SVE(MyN, P.X, P.Z, h, gamma_w_ft, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1,
+                ModMain.SVE(MyN, P.X, P.Z, h, gamma_w_ft, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1,
                     True, UseCustomLineMode, SoilCodes(0), False, P3)
 
-            MyXL.Add_SimpleText("For compression: Examine SPT blow counts from El. " & Math.Round(P.Z, 3) & GeneralInfo.UnitL & " to El. " & Math.Round(P.Z - Leff_tens, 3) &
-                GeneralInfo.UnitL)
+            MyXL.Add_SimpleText("For compression: Examine SPT blow counts from El. " & Math.Round(P.Z, 3) & MOD_3D_Project.GeneralInfo.UnitL & " to El. " & Math.Round(P.Z - Leff_tens, 3) &
+                MOD_3D_Project.GeneralInfo.UnitL)
             Dim Esoil As Double
             Dim UnitWT_PCF As Double
             Dim DEsoil As Double
@@ -65,8 +65,8 @@ Partial Module MOD_PileSettlementAnalysis
                                                                     P3)
 
 
-            MyXL.Add_SimpleText("For tension: Examine SPT blow counts from El. " & Math.Round(P.Z, 3) & GeneralInfo.UnitL & " to El. " & Math.Round(P.Z + Leff_tens, 3) &
-                GeneralInfo.UnitL)
+            MyXL.Add_SimpleText("For tension: Examine SPT blow counts from El. " & Math.Round(P.Z, 3) & MOD_3D_Project.GeneralInfo.UnitL & " to El. " & Math.Round(P.Z + Leff_tens, 3) &
+                MOD_3D_Project.GeneralInfo.UnitL)
             Dim Esoil_tens As Double
             Dim UnitWT_PCF_tens As Double
             ' The negative length sets the tension window above the plate, from P.Z up to P.Z +
@@ -98,8 +98,8 @@ Partial Module MOD_PileSettlementAnalysis
             ' example, 20 ksf × 0.5 ft² = 10 kips.
             SPTqa_comp_STD *= P.Ah
             Q1T *= P.Ah
-            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Comp", "q", "comp.ULT", "A", "PL", Math.Round(SPTqa_comp_STD, 3), Project3D.GeneralInfo.UnitS)
-            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Tension", "q", "tension.ULT", "A", "PL", Math.Round(Q1T, 3), Project3D.GeneralInfo.UnitS)
+            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Comp", "q", "comp.ULT", "A", "PL", Math.Round(SPTqa_comp_STD, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
+            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Tension", "q", "tension.ULT", "A", "PL", Math.Round(Q1T, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
 
 
             'save for reporting
@@ -129,12 +129,12 @@ Partial Module MOD_PileSettlementAnalysis
             Dim fr As Double
             Dim conv As Double = 1000 'initialize as English units
             If DS1.ProjectInfo.UnitSystem >= 2 Then
-                conv = GeneralInfo.ConvC
-                Dim UnitL As String = GeneralInfo.UnitL '"m" or "ft"
+                conv = MOD_3D_Project.GeneralInfo.ConvC
+                Dim UnitL As String = MOD_3D_Project.GeneralInfo.UnitL '"m" or "ft"
 
             End If
 
-            MySl = SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
+            MySl = ModMain.SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
             c = MySl.c / conv
             fr = MySl.FR * Math.PI / 180
             Try
@@ -142,9 +142,9 @@ Partial Module MOD_PileSettlementAnalysis
             Catch ex As Exception
             End Try
 
-            Dim gamma_w_ft As Double = Water_UatXYZ(MyN, DS1, P.X, P.Z, 0, DS1.ProjectInfo)
+            Dim gamma_w_ft As Double = MODwater.Water_UatXYZ(MyN, DS1, P.X, P.Z, 0, DS1.ProjectInfo)
             Dim el_ft As Integer
-            Dim h As Double = Water_EL(MyN, P.X, DS1, el_ft)
+            Dim h As Double = MODwater.Water_EL(MyN, P.X, DS1, el_ft)
 
             'just integrate 2x because SAL,SCH leave the C-phi. assumption the same
             Dim Leff_tens As Double
@@ -154,11 +154,11 @@ Partial Module MOD_PileSettlementAnalysis
 
 
             Dim sigma_v_ksf As Double =
-                SVE(MyN, P.X, P.Z, h, gamma_w_ft, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1,
+                ModMain.SVE(MyN, P.X, P.Z, h, gamma_w_ft, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1,
                     True, UseCustomLineMode, SoilCodes(0), False, P3)
 
-            MyXL.Add_SimpleText("For compression: Examine initial SPT blow counts from El. " & Math.Round(P.Z, 3) & GeneralInfo.UnitL & " to El. " & Math.Round(P.Z - Leff_tens, 3) &
-                GeneralInfo.UnitL)
+            MyXL.Add_SimpleText("For compression: Examine initial SPT blow counts from El. " & Math.Round(P.Z, 3) & MOD_3D_Project.GeneralInfo.UnitL & " to El. " & Math.Round(P.Z - Leff_tens, 3) &
+                MOD_3D_Project.GeneralInfo.UnitL)
             Dim Esoil As Double
             Dim UnitWT_PCF As Double
             Dim DEsoil As Double
@@ -168,7 +168,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                                     UseCustomLineMode, True, Esoil, UnitWT_PCF, P.MyNSPT(MyN),
                                                                     MyXL, SP.PileInstallMethod, DEsoil,
                                                                     P3)
-            Dim convV As Double = DetermineUnitConvertorStress(1, DS1.ProjectInfo.UnitSystem)
+            Dim convV As Double = ModMain.DetermineUnitConvertorStress(1, DS1.ProjectInfo.UnitSystem)
             ' Each cone method replaces the SPT pressure. If HA.TXdotMethod matches no case, the
             ' SPT pressure is kept.
             Select Case HA.TXdotMethod
@@ -177,19 +177,19 @@ Partial Module MOD_PileSettlementAnalysis
                 Case Texas_Cone_Type.Salman
                     ' This is the depth below the stage 0 ground surface, clamped at 0 for plates
                     ' above the surface. For example, surface 100 with Z = 85 gives DRS = 15.
-                    Dim DRS As Double = Math.Max(Y_Surface(0, P.X, DS1.Stages(0)) - P.Z, 0.0#)
+                    Dim DRS As Double = Math.Max(ModMain.Y_Surface(0, P.X, DS1.Stages(0)) - P.Z, 0.0#)
                     Dim RQD As Double = SPTrec.GetRQDatDepth(DRS)
                     SPTqa_comp_STD = MOD_TexasDotPiles.TXDOTpileCap.PointBearingSalman(P.MySL(MyN), P.MyNSPT(MyN), convV, MyXL, RQD, HA.ForceHardShale)
                 Case Texas_Cone_Type.Salman_2024
-                    Dim DRS As Double = Math.Max(Y_Surface(0, P.X, DS1.Stages(0)) - P.Z, 0.0#)
+                    Dim DRS As Double = Math.Max(ModMain.Y_Surface(0, P.X, DS1.Stages(0)) - P.Z, 0.0#)
                     Dim RQD As Double = SPTrec.GetRQDatDepth(DRS)
                     Dim RE As Double = SPTrec.GetRECatDepth(DRS)
                     SPTqa_comp_STD = MOD_TexasDotPiles.TXDOTpileCap.PointBearingSalman2024(P.MySL(MyN), P.MyNSPT(MyN), convV, MyXL, RQD, RE, HA.SalmanUseRockQU, DS1.ProjectInfo, HA.SalmanDontLimitTCPto2INCH)
 
             End Select
 
-            MyXL.Add_SimpleText("For tension: Examine SPT blow counts from El. " & Math.Round(P.Z, 3) & GeneralInfo.UnitL & " to El. " & Math.Round(P.Z + Leff_tens, 3) &
-                GeneralInfo.UnitL)
+            MyXL.Add_SimpleText("For tension: Examine SPT blow counts from El. " & Math.Round(P.Z, 3) & MOD_3D_Project.GeneralInfo.UnitL & " to El. " & Math.Round(P.Z + Leff_tens, 3) &
+                MOD_3D_Project.GeneralInfo.UnitL)
             Dim Esoil_tens As Double
             Dim UnitWT_PCF_tens As Double
             ' This fills P.MyNSPT_TENS(MyN), which the tension cone methods below read.
@@ -201,11 +201,11 @@ Partial Module MOD_PileSettlementAnalysis
                 Case Texas_Cone_Type.Original_N_TxD
                     Q1T = MOD_TexasDotPiles.TXDOTpileCap.PointBearing(P.MySL(MyN), P.MyNSPT_TENS(MyN), convV, MyXL)
                 Case Texas_Cone_Type.Salman
-                    Dim DRS As Double = Math.Max(Y_Surface(0, P.X, DS1.Stages(0)) - P.Z, 0.0#)
+                    Dim DRS As Double = Math.Max(ModMain.Y_Surface(0, P.X, DS1.Stages(0)) - P.Z, 0.0#)
                     Dim RQD As Double = SPTrec.GetRQDatDepth(DRS)
                     Q1T = MOD_TexasDotPiles.TXDOTpileCap.PointBearingSalman(P.MySL(MyN), P.MyNSPT_TENS(MyN), convV, MyXL, RQD, HA.ForceHardShale)
                 Case Texas_Cone_Type.Salman_2024
-                    Dim DRS As Double = Math.Max(Y_Surface(0, P.X, DS1.Stages(0)) - P.Z, 0.0#)
+                    Dim DRS As Double = Math.Max(ModMain.Y_Surface(0, P.X, DS1.Stages(0)) - P.Z, 0.0#)
                     Dim RQD As Double = SPTrec.GetRQDatDepth(DRS)
                     Dim RE As Double = SPTrec.GetRECatDepth(DRS)
                     Q1T = MOD_TexasDotPiles.TXDOTpileCap.PointBearingSalman2024(P.MySL(MyN), P.MyNSPT_TENS(MyN), convV, MyXL, RQD, RE, HA.SalmanUseRockQU, DS1.ProjectInfo, HA.SalmanDontLimitTCPto2INCH)
@@ -230,8 +230,8 @@ Partial Module MOD_PileSettlementAnalysis
             ' 10 kips.
             SPTqa_comp_STD *= P.Ah
             Q1T *= P.Ah
-            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Comp", "q", "comp.ULT", "A", "PL", Math.Round(SPTqa_comp_STD, 3), Project3D.GeneralInfo.UnitS)
-            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Tension", "q", "tension.ULT", "A", "PL", Math.Round(Q1T, 3), Project3D.GeneralInfo.UnitS)
+            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Comp", "q", "comp.ULT", "A", "PL", Math.Round(SPTqa_comp_STD, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
+            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Tension", "q", "tension.ULT", "A", "PL", Math.Round(Q1T, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
 
 
             'save for reporting

@@ -36,11 +36,11 @@ Partial Module MOD_PileSettlementAnalysis
             Dim tempSoil As New Soil
             Dim tempConvF As Double = 1000
             If DS1.ProjectInfo.UnitSystem >= 2 Then
-                tempConvF = GeneralInfo.ConvC 'convert from kPa
-                Dim temp = GeneralInfo.ConvC   'change from kPa to tsf
+                tempConvF = MOD_3D_Project.GeneralInfo.ConvC 'convert from kPa
+                Dim temp = MOD_3D_Project.GeneralInfo.ConvC   'change from kPa to tsf
             End If
 
-            tempSoil = SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
+            tempSoil = ModMain.SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
             Dim Cu As Double = tempSoil.c / tempConvF
             Dim FrictionAngleRad As Double = tempSoil.FR * Math.PI / 180
             Try
@@ -51,9 +51,9 @@ Partial Module MOD_PileSettlementAnalysis
             Catch ex As Exception
             End Try
 
-            Dim Uz As Double = Water_UatXYZ(MyN, DS1, P.X, P.Z, 0, DS1.ProjectInfo)
+            Dim Uz As Double = MODwater.Water_UatXYZ(MyN, DS1, P.X, P.Z, 0, DS1.ProjectInfo)
             Dim ELtop As Integer
-            Dim ELtopPos As Double = Water_EL(MyN, P.X, DS1, ELtop)
+            Dim ELtopPos As Double = MODwater.Water_EL(MyN, P.X, DS1, ELtop)
 
             ' The default search window is 2 diameters around the tip, or 1.5 for helical
             ' piles. Methods 0 and 3 keep these defaults, and the window above starts equal to
@@ -88,7 +88,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Case 2 'eslami Felleneous
                     ' Tip depth below the local ground surface, used as the reference for the
                     ' Eslami-Fellenius window.
-                    Dim Fel_d14_LocalEL As Double = (Y_SurfaceGeneral(MyN, P.X, DS1)) - P.Z
+                    Dim Fel_d14_LocalEL As Double = (ModMain.Y_SurfaceGeneral(MyN, P.X, DS1)) - P.Z
                     ' Tip depth measured from the boring's top elevation, which is also the
                     ' reference for the CPT depths used below.
                     Dim TempBelowDiaBot As Double = MyB.EL(1) - P.Z
@@ -156,7 +156,7 @@ Partial Module MOD_PileSettlementAnalysis
                         QcompFromOutSoil = Array_FindAverage(tipqc)
                         If HA.CPT_TipUseGeometricAverage = True Then QcompFromOutSoil = Array_FindGeometricAverage(tipqc)
 
-                        QcompFromOutSoil = ReturnValBetweenLowAveHigh(qmin, QcompFromOutSoil, qmax, HA.CPT_fs_PercentToUpper)
+                        QcompFromOutSoil = MOD_Helical.ReturnValBetweenLowAveHigh(qmin, QcompFromOutSoil, qmax, HA.CPT_fs_PercentToUpper)
                         ' A unit tip resistance multiplied by the plate or tip area Ah gives a
                         ' force.
                         QcompFromOutSoil = QcompFromOutSoil * P.Ah
@@ -178,7 +178,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim qmax As Double = Array_FindMax(tipqc)
                         QcompFromOutSoil = Array_FindAverage(tipqc)
                         If HA.CPT_TipUseGeometricAverage = True Then QcompFromOutSoil = Array_FindGeometricAverage(tipqc)
-                        QcompFromOutSoil = ReturnValBetweenLowAveHigh(qmin, QcompFromOutSoil, qmax, HA.CPT_fs_PercentToUpper)
+                        QcompFromOutSoil = MOD_Helical.ReturnValBetweenLowAveHigh(qmin, QcompFromOutSoil, qmax, HA.CPT_fs_PercentToUpper)
                         QcompFromOutSoil = QcompFromOutSoil * P.Ah
                     Case 3  'EC7
                         Dim EC7 As New CPT_EC7_Method
@@ -187,7 +187,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim ShaftD_Above_Tip_M As Double = (P.D * DS1.ProjectInfo.ConvDX)
 
                         '2) Zone below tip for each index pick an average value 
-                        Dim EC7_H_Below As Double = NonHelicalSections(HP.Li(0).NonHelicalIndex).getD
+                        Dim EC7_H_Below As Double = ModMain.NonHelicalSections(HP.Li(0).NonHelicalIndex).getD
                         ' The section diameter is converted with the same ConvDX as the shaft
                         ' diameter, so the two stay in the same units.
                         EC7_H_Below = EC7_H_Below * DS1.ProjectInfo.ConvDX
@@ -202,7 +202,7 @@ Partial Module MOD_PileSettlementAnalysis
                             Pile_B = 0
                         End If
 
-                        Dim CPT_Tip_Elevation As Double = Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z
+                        Dim CPT_Tip_Elevation As Double = ModMain.Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z
                         Dim Tip_CPT_Index As Integer = CPTrec.FindIndexAtDepth(CPT_Tip_Elevation)
                         Dim Q1LowandAverage As Integer = -1
                         ' Embedment expressed in diameters. For example, Lfix + Lfree = 6 with
@@ -282,12 +282,12 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim qmax As Double = Array_FindMax(tipqc)
                         QcompFromOutSoil = Array_FindAverage(tipqc)
                         If HA.CPT_TipUseGeometricAverage = True Then QcompFromOutSoil = Array_FindGeometricAverage(tipqc)
-                        QcompFromOutSoil = ReturnValBetweenLowAveHigh(qmin, QcompFromOutSoil, qmax, HA.CPT_fs_PercentToUpper)
+                        QcompFromOutSoil = MOD_Helical.ReturnValBetweenLowAveHigh(qmin, QcompFromOutSoil, qmax, HA.CPT_fs_PercentToUpper)
                         QcompFromOutSoil = QcompFromOutSoil * P.Ah
                     Case 5  'Eslami-Fellinius
                         Dim EF As New CPT_Elsami_Fellenious_Method
                         'get start and top QS
-                        Dim FellamiusD14Zelev As Double = Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z
+                        Dim FellamiusD14Zelev As Double = ModMain.Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z
                         Dim TopDepthEF As Double
                         Dim BottomDepthEF As Double
                         ' This method sets its own depth window around the tip, independent of
@@ -328,7 +328,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                         '2) Zone below tip for each index pick an average value 
                         Dim ShaftD_Above_Tip_M As Double = P.D * DS1.ProjectInfo.ConvDX
-                        Dim H_below As Double = NonHelicalSections(HP.Li(0).NonHelicalIndex).getD
+                        Dim H_below As Double = ModMain.NonHelicalSections(HP.Li(0).NonHelicalIndex).getD
                         Dim Pile_B As Double
                         With DS1.ProjectInfo
                             Pile_B = 0
@@ -339,7 +339,7 @@ Partial Module MOD_PileSettlementAnalysis
                             End If
                         End With
 
-                        Dim CPT_Tip_Elevation As Double = Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z
+                        Dim CPT_Tip_Elevation As Double = ModMain.Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z
                         Dim Tip_CPT_Index As Integer = CPTrec.FindIndexAtDepth(CPT_Tip_Elevation)
                         Dim Q1LowandAverage As Integer
 
@@ -395,14 +395,14 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim QcadvanceationAverage As Double
 
                         Dim Pile_D_m As Double = P.D * DS1.ProjectInfo.ConvDX
-                        Dim Dbelow As Double = NonHelicalSections(HP.Li(0).NonHelicalIndex).getD
+                        Dim Dbelow As Double = ModMain.NonHelicalSections(HP.Li(0).NonHelicalIndex).getD
                         Dbelow = Dbelow * DS1.ProjectInfo.ConvDX
                         Dim Bsocket As Double = 0
                         If SP.UseBelledCaisson = True Then Bsocket = SP.BelledHeight
 
                         If HP.IsHelical = True Then Bsocket = 0
 
-                        Dim CPT_Tip_Elevation As Double = Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z
+                        Dim CPT_Tip_Elevation As Double = ModMain.Y_SurfaceGeneral(MyN, P.X, DS1) - P.Z
                         Dim Tip_CPT_Index As Integer = CPTrec.FindIndexAtDepth(CPT_Tip_Elevation)
 
                         Dim QcIndex As Integer = -1
@@ -547,8 +547,8 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' Report values are rounded to 3 decimals. The capacities stored on P below are
             ' not rounded.
-            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Comp", "q", "comp.ULT", "A", "PL", Math.Round(QcompFromOutSoil, 3), Project3D.GeneralInfo.UnitS)
-            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Tension", "q", "tension.ULT", "A", "PL", Math.Round(Q1T, 3), Project3D.GeneralInfo.UnitS)
+            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Comp", "q", "comp.ULT", "A", "PL", Math.Round(QcompFromOutSoil, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
+            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Tension", "q", "tension.ULT", "A", "PL", Math.Round(Q1T, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
             If HA.Soil_EstimateE_FromSPT = True Then
                 P.Esoil(MyN) = EsoilNewC1
                 ' Without a positive initial modulus, the shear modulus comes from E/(2(1+ν)).

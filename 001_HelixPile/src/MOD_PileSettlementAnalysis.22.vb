@@ -16,11 +16,11 @@ Partial Module MOD_PileSettlementAnalysis
 
             '///GET Layer data/////////////////////////////
             Dim tMySoil As New Soil
-            tMySoil = SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
+            tMySoil = ModMain.SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
 
 
             '******SOIL and WATER LAYER properties*****
-            Dim c1 As Double = If(DS1.ProjectInfo.UnitSystem >= 2, GeneralInfo.ConvC, 1000)
+            Dim c1 As Double = If(DS1.ProjectInfo.UnitSystem >= 2, MOD_3D_Project.GeneralInfo.ConvC, 1000)
             Dim c As Double = tMySoil.c / c1
             Dim FR As Double
             FR = tMySoil.FR * (Math.PI / 180)
@@ -32,8 +32,8 @@ Partial Module MOD_PileSettlementAnalysis
 
 
             Dim Uat As Double, EL_WT As Double, EL_Ground As Integer
-            Uat = Water_UatXYZ(MyN, DS1, P.X, P.Z, 0, DS1.ProjectInfo)
-            EL_WT = Water_EL(MyN, P.X, DS1, EL_Ground)
+            Uat = MODwater.Water_UatXYZ(MyN, DS1, P.X, P.Z, 0, DS1.ProjectInfo)
+            EL_WT = MODwater.Water_EL(MyN, P.X, DS1, EL_Ground)
             '******END SOIL and WATER LAYER properties*****
 
             'GEO-encastre tip shear zone
@@ -43,10 +43,10 @@ Partial Module MOD_PileSettlementAnalysis
             End If
             Dim Le As Double = P.D * DS1.ProjectInfo.ConvDX * SoilH
 
-            Dim OVB_EFF_Z As Double = SVE(MyN, P.X, P.Z, EL_WT, Uat, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, SoilCodes(0), False, P3)
+            Dim OVB_EFF_Z As Double = ModMain.SVE(MyN, P.X, P.Z, EL_WT, Uat, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, SoilCodes(0), False, P3)
 
             Dim XX As String
-            XX = "For compression: Examine DCP N10 counts from El. " & Math.Round(P.Z, 3) & GeneralInfo.UnitL & " to El. " & Math.Round(P.Z - Le, 3) & GeneralInfo.UnitL
+            XX = "For compression: Examine DCP N10 counts from El. " & Math.Round(P.Z, 3) & MOD_3D_Project.GeneralInfo.UnitL & " to El. " & Math.Round(P.Z - Le, 3) & MOD_3D_Project.GeneralInfo.UnitL
             MyXL.Add_SimpleText(XX)
 
             Dim MyTempE As Double, MyTempG As Double, MyTempEur As Double
@@ -55,7 +55,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim av_Nblows As Double
             av_Nblows = SPTrec.GetAverageBearingPressure(MyN, DS1, ST, MyB, MySoils, tempUserCode, SPTbearingAssume, P.Z, P.X, 2, Le, UseCustomLineMode, True,
                                             MyTempE, MyTempG, P.MyNSPT(MyN), MyXL, SP.PileInstallMethod, MyTempEur, P3)
-            XX = "For tension: Examine DCP blow counts from El. " & Math.Round(P.Z, 3) & GeneralInfo.UnitL & " to El. " & Math.Round(P.Z + Le, 3) & GeneralInfo.UnitL
+            XX = "For tension: Examine DCP blow counts from El. " & Math.Round(P.Z, 3) & MOD_3D_Project.GeneralInfo.UnitL & " to El. " & Math.Round(P.Z + Le, 3) & MOD_3D_Project.GeneralInfo.UnitL
             MyXL.Add_SimpleText(XX)
 
             ' A negative Le makes the averaging run upward from the plate.
@@ -78,8 +78,8 @@ Partial Module MOD_PileSettlementAnalysis
             Q1T = Q1T * P.Ah
 
             '//////////////////////////
-            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Comp", "q", "comp.ULT", "A", "PL", Math.Round(Out, 3), Project3D.GeneralInfo.UnitS)
-            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Tension", "q", "tension.ULT", "A", "PL", Math.Round(Q1T, 3), Project3D.GeneralInfo.UnitS)
+            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Comp", "q", "comp.ULT", "A", "PL", Math.Round(Out, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
+            MyXL.Add_TwoParameterMultiply("Q", MyDES & ".ULT.Tension", "q", "tension.ULT", "A", "PL", Math.Round(Q1T, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
 
             P.Esoil(MyN) = MyTempE
             P.Gsoil(MyN) = MyTempG
@@ -103,15 +103,15 @@ Partial Module MOD_PileSettlementAnalysis
                                                                   ByRef MyXL As MyXML_Result)
             Dim qu_cap As Double = p.V_SVE(MyN) * HA.PercentMaxUpliftSVE / 100
             MyXL.Add_SimpleText("Max bearing pressure set as percentage of vertical effective stress at plate:")
-            MyXL.Add_SimpleEqual(GREEK_Sigma, "v.eff", Math.Round(p.V_SVE(MyN), Project3D.GeneralInfo.RoundF + 2), Project3D.GeneralInfo.UnitS)
+            MyXL.Add_SimpleEqual(GREEK_Sigma, "v.eff", Math.Round(p.V_SVE(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF + 2), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
             MyXL.Add_TwoParameterMultiply("q",
                                           "u.Tension.max",
                                           Math.Round(HA.PercentMaxUpliftSVE / 100, 3),
                                           "",
                                           GREEK_Sigma,
                                           "v.eff",
-                                          Math.Round(qu_cap, Project3D.GeneralInfo.RoundF + 2),
-                                          Project3D.GeneralInfo.UnitS)
+                                          Math.Round(qu_cap, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 2),
+                                          MOD_3D_Project.Project3D.GeneralInfo.UnitS)
             Dim Q_cap As Double = p.Ah * qu_cap
             MyXL.Add_TwoParameterMultiply("Q",
                                           "u.Tension.max",
@@ -119,13 +119,13 @@ Partial Module MOD_PileSettlementAnalysis
                                           "h",
                                           "q",
                                           "u.Tension.max",
-                                          Math.Round(Q_cap, Project3D.GeneralInfo.RoundF),
-                                          Project3D.GeneralInfo.UnitF)
+                                          Math.Round(Q_cap, MOD_3D_Project.Project3D.GeneralInfo.RoundF),
+                                          MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             p.CAPGEOULT_TENS(MyN) = Math.Min(p.CAPGEOULT_TENS(MyN), Q_cap)
             MyXL.Add_SimpleEqual("Q",
                                  "u.Tension",
-                                 Math.Round(p.CAPGEOULT_TENS(MyN), Project3D.GeneralInfo.RoundF),
-                                 Project3D.GeneralInfo.UnitF)
+                                 Math.Round(p.CAPGEOULT_TENS(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF),
+                                 MOD_3D_Project.Project3D.GeneralInfo.UnitF)
         End Sub
         Public Sub GetCPT_EslamiFellenius_DepthAboveAndBelowTip(ByRef CPTrec As CPTlog, ByRef P As HelicPlateResults, ByRef MyI As ProjectInformation, ByRef MyDepth As Double, ByRef MyDepthAbove As Double, ByRef MyDepthBelow As Double, ByRef HP As Helical_Pile)
             Dim D As Double = P.D * MyI.ConvDX
@@ -334,9 +334,9 @@ Partial Module MOD_PileSettlementAnalysis
             'CREATES SHARED PATH FOR POTENTIAL FAILURE ENVELOPE FOR CONE
             'IF SOIL DIT IS > HELIX DIA, ASSUMES SOI BETWEEN HELIX AND SHEAR SURFACE IS EFFECTIVELY REMOUVED DUE TO HELIX ROTATION
 
-            Dim Uat As Double = Y_water(MyN, DS.Stages(MyN).Water, p.X, p.X)
+            Dim Uat As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, p.X, p.X)
             Dim Q1Lim As Double = 0.0
-            Dim WedgeArea As Double = SVE(MyN, p.X, p.Z, Uat, Q1Lim, P3.Borings(DS.BoringIndex), False, DS.ProjectInfo.UnitSystem,
+            Dim WedgeArea As Double = ModMain.SVE(MyN, p.X, p.Z, Uat, Q1Lim, P3.Borings(DS.BoringIndex), False, DS.ProjectInfo.UnitSystem,
                                     MySoils, DS, False, DS.UseCustomLineMode, tempUserCode, False, P3)
 
 
@@ -348,11 +348,11 @@ Partial Module MOD_PileSettlementAnalysis
             ' A vertical pile takes the ground surface at p.X. Otherwise the pile line is
             ' intersected with the stage, and no intersection gives 0.
             If Math.Round(Math.Sin(RAD(HP.Angle)), 2) = 1 Then
-                ShearSurfaceEl = Y_SurfaceGeneral(MyN, p.X, DS)
+                ShearSurfaceEl = ModMain.Y_SurfaceGeneral(MyN, p.X, DS)
             Else
                 Dim MyM As Double = Math.Tan(RAD(HP.Angle))
                 Dim OutX As Double, OutY As Double
-                If Not Find_Line_StageIntersection(True, p.X, p.Z, MyM, DS.Stages(MyN), OutX, OutY) Then Return 0
+                If Not ModMain.Find_Line_StageIntersection(True, p.X, p.Z, MyM, DS.Stages(MyN), OutX, OutY) Then Return 0
                 ShearSurfaceEl = OutY
             End If
             ' The cone needs ground above the plate.
@@ -381,7 +381,7 @@ Partial Module MOD_PileSettlementAnalysis
                 'SIMPLY TREATS AS HELICAL PLATE
                 X = X + dZ * Math.Cos(RAD(HP.Angle))
                 Y = Y + dZ * Math.Sin(RAD(HP.Angle))
-                MySoil = SoilAt_XYZ(MyN, X, Y, DS, P3.Borings(DS.BoringIndex), MySoils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3)
+                MySoil = ModMain.SoilAt_XYZ(MyN, X, Y, DS, P3.Borings(DS.BoringIndex), MySoils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3)
 
 
                 RAD_UNIT = MySoil.FR * Math.PI / 180
@@ -401,7 +401,7 @@ Partial Module MOD_PileSettlementAnalysis
                 W = W + dZ0
                 W = Math.Min(W, MaxWidth)
 
-                Uat = Y_water(MyN, DS.Stages(MyN).Water, X, Y)
+                Uat = MODwater.Y_water(MyN, DS.Stages(MyN).Water, X, Y)
                 If Y > Uat Then sa = MySoil.gd
 
                 ' 45° in radians is π/4, so this is the mean of the circle areas for width W and
@@ -447,19 +447,19 @@ Partial Module MOD_PileSettlementAnalysis
 
                         Select Case SP.GeneralType
                             Case 1
-                                Call PerformSettlementAnalysisHelical(i, DS, TempCode, Project3D.Borings(DS.BoringIndex), tempSoils, HelicalAnchors(SP.Index), ISuplift, RES, HA(i), SP, OptIncludeExternalRC)
+                                Call PerformSettlementAnalysisHelical(i, DS, TempCode, MOD_3D_Project.Project3D.Borings(DS.BoringIndex), tempSoils, ModMain.HelicalAnchors(SP.Index), ISuplift, RES, HA(i), SP, OptIncludeExternalRC)
 
                             Case 0
                                 ' A failure in this analysis is swallowed so the other cases still
                                 ' run. Helical failures are not caught here.
                                 Try
-                                    Call PerformSettlementAnalysisNH(i, DS, TempCode, Project3D.Borings(DS.BoringIndex), tempSoils, ISuplift, RES, HA(i), SP)
+                                    Call PerformSettlementAnalysisNH(i, DS, TempCode, MOD_3D_Project.Project3D.Borings(DS.BoringIndex), tempSoils, ISuplift, RES, HA(i), SP)
                                 Catch ex As Exception
                                     i = i
                                 End Try
                             Case 2
                                 Try
-                                    Call PerformSettlementAnalysisStoneColumn(i, DS, TempCode, Project3D.Borings(DS.BoringIndex), tempSoils, ISuplift, RES, HA(i), SP)
+                                    Call PerformSettlementAnalysisStoneColumn(i, DS, TempCode, MOD_3D_Project.Project3D.Borings(DS.BoringIndex), tempSoils, ISuplift, RES, HA(i), SP)
                                 Catch ex As Exception
                                     i = i
                                 End Try

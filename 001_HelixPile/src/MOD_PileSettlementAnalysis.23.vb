@@ -286,7 +286,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' This evaluates as (E / 2) * (1 + v). For E = 20000 and v = 0.3 it gives
                     ' 13000. The layer is taken from SL(j), but the stress is taken from point j -
                     ' 1.
-                    Dim Eb As Double = SoilModel_ReturnE(HRES.StressPoints(MyN).SL(j), HRES.StressPoints(MyN).SVeff(j - 1), False) / 2 * (1 + HRES.StressPoints(MyN).SL(j).v)
+                    Dim Eb As Double = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(j), HRES.StressPoints(MyN).SVeff(j - 1), False) / 2 * (1 + HRES.StressPoints(MyN).SL(j).v)
 
                     'calculated Kz' based on masters thesis (1993) of michael Day and 1991 paper by same author
                     ' Day, M. M. (1992). Pile Foundation Research and Development Project: Kz Curves from Pile Load Tests Simulated with the Finite Element Method (No. R&D PROJECT 124926).
@@ -516,7 +516,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If SegmentShaft_ULT > 0 Then
 
 
-                    Dim Eb As Double = SoilModel_ReturnE(HRES.StressPoints(MyN).SL(j), HRES.StressPoints(MyN).SVeff(j - 1), False) / 2 * (1 + HRES.StressPoints(MyN).SL(j).v)
+                    Dim Eb As Double = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(j), HRES.StressPoints(MyN).SVeff(j - 1), False) / 2 * (1 + HRES.StressPoints(MyN).SL(j).v)
 
                     'calculated Kz' based on masters thesis (1993) of michael Day and 1991 paper by same author
                     ' Day, M. M. (1992). Pile Foundation Research and Development Project: Kz Curves from Pile Load Tests Simulated with the Finite Element Method (No. R&D PROJECT 124926).

@@ -136,7 +136,7 @@ Partial Module MOD_PileSettlementAnalysis
                 'Add to the ShaftResponse(j) the Bearing object with the parameters of calculatrion.
 
                 'Shaft Modulus of Elasticity
-                ShaftElasticModulus = SoilModel_ReturnE(HRES.StressPoints(MyN).SL(I), HRES.StressPoints(MyN).SVeff(I - 1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(I).v)
+                ShaftElasticModulus = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(I), HRES.StressPoints(MyN).SVeff(I - 1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(I).v)
 
                 ' Both branches pass the same arguments to SetPYresponse_ShaftFriction; only the
                 ' elevation reference noted in each differs. Elements with no positive friction
@@ -359,7 +359,7 @@ Partial Module MOD_PileSettlementAnalysis
                 'Add to the ShaftResponse(j) the Bearing object with the parameters of calculatrion.
 
                 'Shaft Modulus of Elasticity
-                ShaftElasticModulus = SoilModel_ReturnE(HRES.StressPoints(MyN).SL(I), HRES.StressPoints(MyN).SVeff(I - 1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(I).v)
+                ShaftElasticModulus = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(I), HRES.StressPoints(MyN).SVeff(I - 1), True) / 2 * (1 + HRES.StressPoints(MyN).SL(I).v)
 
 
                 If pShaftFriction > 0.0 Then
@@ -432,14 +432,14 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             'Parameters may changed when we are doing axial design (concrete fatigue)
-            If currSection.RebarMatIndex > RebarSteel.GetUpperBound(0) Then
-                currSection.RebarMatIndex = RebarSteel.GetUpperBound(0)
+            If currSection.RebarMatIndex > ModMain.RebarSteel.GetUpperBound(0) Then
+                currSection.RebarMatIndex = ModMain.RebarSteel.GetUpperBound(0)
             End If
-            If currSection.ConcMatIndex > Concrete.GetUpperBound(0) Then
-                currSection.ConcMatIndex = Concrete.GetUpperBound(0)
+            If currSection.ConcMatIndex > ModMain.Concrete.GetUpperBound(0) Then
+                currSection.ConcMatIndex = ModMain.Concrete.GetUpperBound(0)
             End If
-            If currSection.TimberMatIndex > Timber.GetUpperBound(0) Then
-                currSection.TimberMatIndex = Timber.GetUpperBound(0)
+            If currSection.TimberMatIndex > ModMain.Timber.GetUpperBound(0) Then
+                currSection.TimberMatIndex = ModMain.Timber.GetUpperBound(0)
             End If
 
             Kaxial_NH = currSection.GetEA(MyI, LoadType) / (tempL * MyI.ConvLD)
@@ -459,14 +459,14 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             'Parameters may changed when we are doing axial design (concrete fatigue)
-            If currSection.RebarMatIndex > RebarSteel.GetUpperBound(0) Then
-                currSection.RebarMatIndex = RebarSteel.GetUpperBound(0)
+            If currSection.RebarMatIndex > ModMain.RebarSteel.GetUpperBound(0) Then
+                currSection.RebarMatIndex = ModMain.RebarSteel.GetUpperBound(0)
             End If
-            If currSection.ConcMatIndex > Concrete.GetUpperBound(0) Then
-                currSection.ConcMatIndex = Concrete.GetUpperBound(0)
+            If currSection.ConcMatIndex > ModMain.Concrete.GetUpperBound(0) Then
+                currSection.ConcMatIndex = ModMain.Concrete.GetUpperBound(0)
             End If
-            If currSection.TimberMatIndex > Timber.GetUpperBound(0) Then
-                currSection.TimberMatIndex = Timber.GetUpperBound(0)
+            If currSection.TimberMatIndex > ModMain.Timber.GetUpperBound(0) Then
+                currSection.TimberMatIndex = ModMain.Timber.GetUpperBound(0)
             End If
 
             Dim KF As Double = currSection.GetEA(MyI, LoadType)

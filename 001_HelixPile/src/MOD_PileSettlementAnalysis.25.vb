@@ -169,7 +169,7 @@ Partial Module MOD_PileSettlementAnalysis
                 'Now get PY info     '  <---November 2023 Find Perimeter for Friction, not Py
                 Call PassPtoPYresponse(PYshaftOUT(j), TotalFS, NpointsInPY, 0.99, False, 0.0#)
                 'Get Average soil effecgive Stress for layer "i"
-                SpointSVeff = SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i), HRES.StressPoints(MyN).SVeff(i - 1), False) / 2.0# * (1.0# + HRES.StressPoints(MyN).SL(i).v)
+                SpointSVeff = MODsoils.SoilModel_ReturnE(HRES.StressPoints(MyN).SL(i), HRES.StressPoints(MyN).SVeff(i - 1), False) / 2.0# * (1.0# + HRES.StressPoints(MyN).SL(i).v)
 
                 If TotalFS > 0.0# Then
 

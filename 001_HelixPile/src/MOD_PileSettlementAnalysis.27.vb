@@ -18,12 +18,12 @@ Partial Module MOD_PileSettlementAnalysis
                 UseShaftJexception = True
             End If
 
-            Dim MyFinConfig As PileFinConfiguration = Nothing
+            Dim MyFinConfig As MOD_PileFins.PileFinConfiguration = Nothing
             If OptExamineFins Then
                 If H.HasFins Then
-                    Dim Findex As Integer = PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                    Dim Findex As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
                     If Findex >= 0 Then
-                        MyFinConfig = Project3D.PileFinConfigs(Findex)
+                        MyFinConfig = MOD_3D_Project.Project3D.PileFinConfigs(Findex)
                     End If
                 End If
             End If
@@ -157,7 +157,7 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
                 Case 1
 
-                    Call MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS.OneilReeseSetPYsideCurve(PY, MyPult, DpileDX, SL, Project3D.GeneralInfo)
+                    Call MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS.OneilReeseSetPYsideCurve(PY, MyPult, DpileDX, SL, MOD_3D_Project.Project3D.GeneralInfo)
 
             End Select
         End Sub
@@ -195,7 +195,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim ConvertUnits As Boolean = True
 
-            Call PassSectionTypeToStressPoints(HRES.StressPoints(iST), iST, HelicalAnchors(HP.Index), HP)
+            Call PassSectionTypeToStressPoints(HRES.StressPoints(iST), iST, ModMain.HelicalAnchors(HP.Index), HP)
 
             Dim isMaxNegative As Boolean = False
             If MyLD.TotalLoadXmax(iST) < 0 Then isMaxNegative = True
@@ -208,10 +208,10 @@ Partial Module MOD_PileSettlementAnalysis
 
                 'Set Axial
                 DirectionAxial = 1
-                Call SetPYshaftSprings(iST, HelicalAnchors(HP.Index), DS1, nDIV, OptCheckMaxPlate, OptH, DirectionAxial, HP, HA, HRES, OptExamineFINS)
+                Call SetPYshaftSprings(iST, ModMain.HelicalAnchors(HP.Index), DS1, nDIV, OptCheckMaxPlate, OptH, DirectionAxial, HP, HA, HRES, OptExamineFINS)
 
                 'Set Tension
-                Call SetPYshaftSpringsTension(iST, HelicalAnchors(HP.Index), DS1, nDIV, OptCheckMaxPlate, HP, HA, HRES, OptExamineFINS)
+                Call SetPYshaftSpringsTension(iST, ModMain.HelicalAnchors(HP.Index), DS1, nDIV, OptCheckMaxPlate, HP, HA, HRES, OptExamineFINS)
                 DirectionLateral = 1
                 Call SetPlatePYresponses(iST, HA, OptCheckMaxPlate, mPlastic, OptCheckMax, DirectionLateral, ConvertUnits, HP, HRES)
 
@@ -222,11 +222,11 @@ Partial Module MOD_PileSettlementAnalysis
 
                 'Set Axial
                 DirectionAxial = 1
-                Call SetPYshaftSpringsNH(iST, HelicalAnchors(HP.Index), DS1, nDIV, OptCheckMaxPlate, OptH, DirectionAxial, HP, HA, HRES)
+                Call SetPYshaftSpringsNH(iST, ModMain.HelicalAnchors(HP.Index), DS1, nDIV, OptCheckMaxPlate, OptH, DirectionAxial, HP, HA, HRES)
 
                 'Set Tension
 
-                Call SetPYshaftSpringsTensionNH(iST, HelicalAnchors(HP.Index), DS1, nDIV, OptCheckMaxPlate, HP, HA, HRES)
+                Call SetPYshaftSpringsTensionNH(iST, ModMain.HelicalAnchors(HP.Index), DS1, nDIV, OptCheckMaxPlate, HP, HA, HRES)
 
                 DirectionLateral = 1
                 Call SetPlatePYresponsesNH(iST, HA, OptCheckMaxPlate, mPlastic, OptCheckMax, DirectionLateral, ConvertUnits, HRES, HP)
@@ -240,7 +240,7 @@ Partial Module MOD_PileSettlementAnalysis
             Call SetPlatePYresponse(MyN, HRES.MyTipPlate.MyPY(MyN), HRES.MyTipPlate, HS, 1.0, 1.0, 1.0, 0, mPlastic, OptCheckMax, OptSpringResponseType, OptConsiderOCR, HP)
 
             If OptConvertUnits Then
-                Call PYresponseModifyYunit(HRES.MyTipPlate.MyPY(MyN), Project3D.GeneralInfo)
+                Call PYresponseModifyYunit(HRES.MyTipPlate.MyPY(MyN), MOD_3D_Project.Project3D.GeneralInfo)
             End If
 
         End Sub
@@ -279,9 +279,9 @@ Partial Module MOD_PileSettlementAnalysis
             ' Conversion runs only after every plate curve is built, because the curves are built
             ' in project displacement units.
             If OptConvertUnits Then
-                Call PYresponseModifyYunit(HRES.MyTipPlate.MyPY(MyN), Project3D.GeneralInfo)
+                Call PYresponseModifyYunit(HRES.MyTipPlate.MyPY(MyN), MOD_3D_Project.Project3D.GeneralInfo)
                 For j As Integer = 0 To HP.MyPlates.GetUpperBound(0)
-                    Call PYresponseModifyYunit(HRES.MyPlates(j).MyPY(MyN), Project3D.GeneralInfo)
+                    Call PYresponseModifyYunit(HRES.MyPlates(j).MyPY(MyN), MOD_3D_Project.Project3D.GeneralInfo)
                 Next
             End If
 
@@ -291,7 +291,7 @@ Partial Module MOD_PileSettlementAnalysis
             Call SetPlatePYresponse(MyN, HRES.MyTipPlate.MyPYtension(MyN), HRES.MyTipPlate, HS, 1.0, 1.0, 1.0, 0, mPlastic, OptCheckMax, -1, False, HP)
 
             If OptConvertUnits Then
-                Call PYresponseModifyYunit(HRES.MyTipPlate.MyPYtension(MyN), Project3D.GeneralInfo)
+                Call PYresponseModifyYunit(HRES.MyTipPlate.MyPYtension(MyN), MOD_3D_Project.Project3D.GeneralInfo)
             End If
 
         End Sub
@@ -320,9 +320,9 @@ Partial Module MOD_PileSettlementAnalysis
 
 
             If OptConvertUnits Then
-                Call PYresponseModifyYunit(HRES.MyTipPlate.MyPYtension(MyN), Project3D.GeneralInfo)
+                Call PYresponseModifyYunit(HRES.MyTipPlate.MyPYtension(MyN), MOD_3D_Project.Project3D.GeneralInfo)
                 For j As Integer = 0 To HP.MyPlates.GetUpperBound(0)
-                    Call PYresponseModifyYunit(HRES.MyPlates(j).MyPYtension(MyN), Project3D.GeneralInfo)
+                    Call PYresponseModifyYunit(HRES.MyPlates(j).MyPYtension(MyN), MOD_3D_Project.Project3D.GeneralInfo)
                 Next
             End If
 
@@ -512,7 +512,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Call SetPYresponse_PlateBase(MyN, PY, PresponseModel, MyPult, Eur, mPlastic, myV_SVE, myPref, myApl, mylength, mycv, mypowerEXP_RF, myER_RF, myR_RF, OptCheckMax, OptConsiderOCR, PPastNetMax, E50)
 
                 Case 1
-                    Call MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS.Oneil_Reese_SetTipCurve(PY, MyPult, mylength, MyPR.MySL(MyN), Project3D.GeneralInfo)
+                    Call MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS.Oneil_Reese_SetTipCurve(PY, MyPult, mylength, MyPR.MySL(MyN), MOD_3D_Project.Project3D.GeneralInfo)
 
             End Select
 
@@ -523,7 +523,7 @@ Partial Module MOD_PileSettlementAnalysis
             If myPult = 0 Then
                 ' With no capacity, the curve becomes a zero-load line of displacements. The point
                 ' count is Dplate / Rebars(0).D converted to Integer, with a minimum of 20.
-                Dim jUB As Integer = Math.Max(Dplate / Rebars(0).D, 20)
+                Dim jUB As Integer = Math.Max(Dplate / MOD_Concrete.Rebars(0).D, 20)
                 ReDim PY.P(jUB)
                 ReDim PY.y(jUB)
                 'Let us make a squiggly line that goes to our plate diameter as k increases:()

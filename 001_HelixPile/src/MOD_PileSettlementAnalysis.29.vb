@@ -27,15 +27,15 @@ Partial Module MOD_PileSettlementAnalysis
                             ' For example, a distance of 3 with Li 5 and dL 2 gives (3 - 5) / -2 =
                             ' 1.
                             LocatDist = (StressPointDistanceFromStart(mySecI, STRP) - HP.Li(i - 1).Li) / -HP.Li(i - 1).dL 'so the distance is from the 1.tip level
-                            If NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).SectionType = 4 Then
-                                S1 = NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).getAbearing(HP.PileTipIsPlugged, 0, HP.Li(i - 1).PreviousSection, True)
-                                S2 = NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).getAbearing(HP.PileTipIsPlugged, LocatDist, HP.Li(i - 1).PreviousSection, True)
+                            If ModMain.NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).SectionType = 4 Then
+                                S1 = ModMain.NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).getAbearing(HP.PileTipIsPlugged, 0, HP.Li(i - 1).PreviousSection, True)
+                                S2 = ModMain.NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).getAbearing(HP.PileTipIsPlugged, LocatDist, HP.Li(i - 1).PreviousSection, True)
                                 ' Scales the value at LocatDist 0 by the bearing area ratio. For
                                 ' example, S1 0.10 and S2 0.08 give 80% of capVal.
                                 capValSp(b - 1) = capVal(i - 1) * S2 / S1
                                 Exit For
-                            ElseIf NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).SectionType = 3 Then
-                                Dim mySec As ConcreteSection = NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).getConcreteSection
+                            ElseIf ModMain.NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).SectionType = 3 Then
+                                Dim mySec As ConcreteSection = ModMain.NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).getConcreteSection
                                 capValSp(b - 1) = mySec.GetWeight(MyI, MCONC, MTIMB, MSTL)
                                 Exit For
                             End If
@@ -83,11 +83,11 @@ Partial Module MOD_PileSettlementAnalysis
             ' A total of exactly zero is handled as tension.
             If MyAxlLoads.TotalLoadZcomp(MyN) > 0 Then 'in compression
                 MyXL.Add_SimpleText("Pile is in compression for stage " & MyN)
-                MyXL.Add_SimpleEqual("F", "comp", Math.Round(MyAxlLoads.TotalLoadZcomp(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("F", "comp", Math.Round(MyAxlLoads.TotalLoadZcomp(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 PassLoadToBeamLoad(MyAxlLoads, MyBeamLoad, MyN, False)
             Else
                 MyXL.Add_SimpleText("Pile is in tension for stage " & MyN)
-                MyXL.Add_SimpleEqual("F", "tension", Math.Round(-MyAxlLoads.TotalLoadZcomp(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("F", "tension", Math.Round(-MyAxlLoads.TotalLoadZcomp(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 PassLoadToBeamLoad(MyAxlLoads, MyBeamLoad, MyN, True)
             End If
 
@@ -96,7 +96,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' MultiplyBeamLoadsByFactor only runs further down. For example, |P| 150 over Pall
                 ' 200 gives 0.75.
                 RES.StressCheckSTRcomp(MyN) = Math.Abs(MyBeamLoad.P) / RES.PallSTR(MyN) 'stress check only in compression
-                MyXL.Add_TwoParameterFractionExtended("Stress check STR", "basic", "F", "Design", "", "P", "Design.STR", "", System.Math.Round(RES.StressCheckSTRcomp(MyN), 3), " (structural check)", System.Math.Round(Math.Abs(MyBeamLoad.P), Project3D.GeneralInfo.RoundF), 1, 1, System.Math.Round(RES.PallSTR(MyN), Project3D.GeneralInfo.RoundF))
+                MyXL.Add_TwoParameterFractionExtended("Stress check STR", "basic", "F", "Design", "", "P", "Design.STR", "", System.Math.Round(RES.StressCheckSTRcomp(MyN), 3), " (structural check)", System.Math.Round(Math.Abs(MyBeamLoad.P), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, System.Math.Round(RES.PallSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
                 If RES.StressCheckSTRcomp(MyN) > 1 Then
                     MyXL.Add_SimpleText("Warning: Design load exceeds design structural capacity (Stress check is greater than 1.0)")
                 End If
@@ -132,7 +132,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ' the beam ratio. For example, Pall 200 with area ratio 0.75 and beam
                         ' ratio 1.0 gives 200 × 0.75 / 1.0 = 150.
                         RES.PallSTR(MyN) *= RES.StressCheckSTRcomp(MyN) / beamCheck.StressCheck
-                        MyXL.Add_TwoParameterFraction("P", "DES.STR", "P.design x STR", "basic", System.Math.Round(beamCheck.StressCheck, 3), "", System.Math.Round(RES.PallSTR(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                        MyXL.Add_TwoParameterFraction("P", "DES.STR", "P.design x STR", "basic", System.Math.Round(beamCheck.StressCheck, 3), "", System.Math.Round(RES.PallSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                     Else
                         ' Here PallSTR is at most zero, so the Min keeps it non-positive unless
                         ' beamCheck.Pa is lower.
@@ -156,7 +156,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' PultSTR can only decrease here, so it must already hold an upper bound before this
             ' call.
             RES.PultSTR(MyN) = Math.Min(RES.PultSTR(MyN), beamCheck.Pa)
-            MyXL.Add_SimpleEqual("P", "CAP.STR.ULT", Math.Round(RES.PultSTR(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " structural capacity")
+            MyXL.Add_SimpleEqual("P", "CAP.STR.ULT", Math.Round(RES.PultSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " structural capacity")
             CheckMechanicalStrength(SP, H(SP.Index), MyN, DS, SteelCodes(DS.SteelCodeIndex), MyXL, RES, HA)
 
         End Sub
@@ -176,10 +176,10 @@ Partial Module MOD_PileSettlementAnalysis
                 Case 0 'nonhelical pile
                     'first we have to redetermine the axial capacity of the section as axial capctity is redetermined for stageses
                     If OptRecalcNHenvelopes And Not IgnoreGlobalCapacityRecalc Then 'sometimes in automatic analysis we wish to skip this step because we recalcultaed the global pile resistance just a step ago
-                        For i = 1 To NonHelicalSections.Count
-                            If NonHelicalSections(i - 1).SectionType = 3 OrElse NonHelicalSections(i - 1).SectionType = 4 Then
+                        For i = 1 To ModMain.NonHelicalSections.Count
+                            If ModMain.NonHelicalSections(i - 1).SectionType = 3 OrElse ModMain.NonHelicalSections(i - 1).SectionType = 4 Then
                                 'redetermine the axial capacity of concrete section only of they are of concrete type
-                                NonHelicalSections(i - 1).ParametrizationConcreteDetailedSection(DS.ConcCodeIndex)
+                                ModMain.NonHelicalSections(i - 1).ParametrizationConcreteDetailedSection(DS.ConcCodeIndex)
                             End If
                         Next
                         SetMPlsForNonHelicalSections(DS)
@@ -226,9 +226,9 @@ Partial Module MOD_PileSettlementAnalysis
                 Case 1 'case of helical pile
                     If OptRecalcNHenvelopes And Not IgnoreGlobalCapacityRecalc Then
                         Dim j As Integer
-                        For j = 0 To HelicalAnchors.GetUpperBound(0)
-                            If HelicalAnchors(j).HasExternalRC Then
-                                HelicalAnchors(j).ParametrizationConcreteDetailedSection(DS.ConcCodeIndex)
+                        For j = 0 To ModMain.HelicalAnchors.GetUpperBound(0)
+                            If ModMain.HelicalAnchors(j).HasExternalRC Then
+                                ModMain.HelicalAnchors(j).ParametrizationConcreteDetailedSection(DS.ConcCodeIndex)
                             End If
                         Next
                     End If

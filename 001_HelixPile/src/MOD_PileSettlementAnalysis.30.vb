@@ -44,14 +44,14 @@ Partial Module MOD_PileSettlementAnalysis
             ' magnitude.
             If MyAxLoads.TotalLoadZcomp(MyN) >= 0 Then
                 MyXL.Add_SimpleText("Pile is in compression for stage " & MyN)
-                MyXL.Add_SimpleEqual("F", "comp", Math.Round(AxialLoad, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("F", "comp", Math.Round(AxialLoad, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 PassLoadToBeamLoad(MyAxLoads, BeamLoad, MyN, False)
                 ' In both branches the moments come from the P-y results at this point, not from
                 ' the load group.
                 BeamLoad.Mx = STRP.PYpileRES(iSTRP).MBOT_XX
             Else
                 MyXL.Add_SimpleText("Pile is in tension for stage " & MyN)
-                MyXL.Add_SimpleEqual("F", "tension", Math.Round(-AxialLoad, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("F", "tension", Math.Round(-AxialLoad, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 PassLoadToBeamLoad(MyAxLoads, BeamLoad, MyN, True)
                 BeamLoad.Mx = STRP.PYpileRES(iSTRP).MBOT_XX
             End If
@@ -70,16 +70,16 @@ Partial Module MOD_PileSettlementAnalysis
             Dim CommentR As String
             ' Section type 3 is designed as steel and type 4 as timber, and any other type goes to
             ' the concrete checks.
-            If NonHelicalSections(SP.Li(iNH).NonHelicalIndex).SectionType = 3 Then
+            If ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).SectionType = 3 Then
                 Dim Dbase As Double
                 If SP.Li(iNH).IsTampered Then
                     ' Fraction of the way along the tapered segment. Example: start 2, length 4,
                     ' distance 3 gives 0.25. dL must be nonzero here.
                     Dbase = (DistanceFromPileStart - SP.Li(iNH).Li) / (SP.Li(iNH).dL)
 
-                    BeamSteel = DirectCast(NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getSteelSection(Dbase, SP.Li(iNH).PreviousSection, True), SteelBeam)
+                    BeamSteel = DirectCast(ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getSteelSection(Dbase, SP.Li(iNH).PreviousSection, True), SteelBeam)
                 Else
-                    BeamSteel = DirectCast(NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getSteelSection(), SteelBeam)
+                    BeamSteel = DirectCast(ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getSteelSection(), SteelBeam)
                 End If
                 Dim FS As Double = 1
                 ' The load factor applies only under an LRFD steel code when the stage enables the
@@ -166,7 +166,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
 
-            ElseIf NonHelicalSections(SP.Li(iNH).NonHelicalIndex).SectionType = 4 Then
+            ElseIf ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).SectionType = 4 Then
                 Dim FS As Double = 1
                 ' Factoring applies only when the timber code is not a service-load code.
                 If TimberCodes(DS.TimberCodeIndex).IsService = False And DS.Stages(MyN).UseWallFS Then
@@ -181,18 +181,18 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim Dbase As Double
 
                     Dbase = (DistanceFromPileStart - SP.Li(iNH).Li) / (SP.Li(iNH).dL)
-                    D = NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getD(Dbase, SP.Li(iNH).PreviousSection, True)
-                    Abearing = NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged, Dbase, SP.Li(iNH).PreviousSection, True)
+                    D = ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getD(Dbase, SP.Li(iNH).PreviousSection, True)
+                    Abearing = ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged, Dbase, SP.Li(iNH).PreviousSection, True)
                 Else
-                    D = NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getD()
-                    Abearing = NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged)
+                    D = ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getD()
+                    Abearing = ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged)
                 End If
 
                 PassBeamCheckOptions(BeamCheck, MyN, DS, RES)
-                Dim TimberId As Integer = NonHelicalSections(SP.Li(iNH).NonHelicalIndex).TimberId()
+                Dim TimberId As Integer = ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).TimberId()
                 Dim Lunbraced As Single = RES.Lunbraced(MyN)
                 Dim TimberDesign As New TimberPileSTRdesign
-                TimberDesign.Analyze(D, Abearing, Lunbraced, BeamLoad, BeamCheck, DS.ProjectInfo, Timber(TimberId), TimberCodes(DS.TimberCodeIndex), D, 0, Lunbraced, True, False, False, 0, 0)
+                TimberDesign.Analyze(D, Abearing, Lunbraced, BeamLoad, BeamCheck, DS.ProjectInfo, ModMain.Timber(TimberId), TimberCodes(DS.TimberCodeIndex), D, 0, Lunbraced, True, False, False, 0, 0)
                 STRP.PYpileRES(iSTRP).McapXX = Math.Abs(BeamCheck.MaX)
                 STRP.PYpileRES(iSTRP).McapYY = Math.Abs(BeamCheck.MaY)
                 STRP.PYpileRES(iSTRP).Pcap = BeamCheck.Pa
@@ -232,14 +232,14 @@ Partial Module MOD_PileSettlementAnalysis
                 ' each axis, so its sign is dropped.
                 BeamLoadX(0).Vx = Math.Max(Math.Abs(STRP.PYpileRES(iSTRP).VTOP_XX), Math.Abs(STRP.PYpileRES(iSTRP).VBOT_XX))
                 BeamLoadX(0).Vy = Math.Max(Math.Abs(STRP.PYpileRES(iSTRP).VTOP_YY), Math.Abs(STRP.PYpileRES(iSTRP).VBOT_YY))
-                BeamLoadX(0).Mx = Math.Round(BeamLoadX(0).Mx, Project3D.GeneralInfo.RoundM)
+                BeamLoadX(0).Mx = Math.Round(BeamLoadX(0).Mx, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
 
-                CO = NonHelicalSections(SP.Li(iNH).NonHelicalIndex).GetChecks(BeamLoadX, FS2)
+                CO = ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).GetChecks(BeamLoadX, FS2)
                 BeamLoadYY(0) = BeamLoadX(0)
                 SwapValues(BeamLoadYY(0).Mx, BeamLoadYY(0).Myy)
                 SwapValues(BeamLoadYY(0).Vx, BeamLoadYY(0).Vy)
-                BeamLoadYY(0).Mx = Math.Round(BeamLoadYY(0).Mx, Project3D.GeneralInfo.RoundM)
-                BeamLoadYY(0).Myy = Math.Round(BeamLoadYY(0).Myy, Project3D.GeneralInfo.RoundM)
+                BeamLoadYY(0).Mx = Math.Round(BeamLoadYY(0).Mx, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+                BeamLoadYY(0).Myy = Math.Round(BeamLoadYY(0).Myy, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
                 ' For a Double, comparing with Nothing tests for 0.
                 If BeamLoadYY(0).Vx = Nothing Then BeamLoadYY(0).Vx = 0.001
                 Dim rebarIsSymmetric As Boolean = False
@@ -247,8 +247,8 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Rebar counts as symmetric when there are no polygon beams and at most one rebar
                 ' set. In that case the YY direction is checked with GetChecks on the swapped load
                 ' instead of GetChecksYY.
-                If CBool(DirectCast(NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getConcreteSection, ConcreteSection).Type = ConcreteSectionType.DetailedSection) Then
-                    DetailedRebar = CType(NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getDetailedSection, ConcreteDetailedSection)
+                If CBool(DirectCast(ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getConcreteSection, ConcreteSection).Type = ConcreteSectionType.DetailedSection) Then
+                    DetailedRebar = CType(ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).getDetailedSection, ConcreteDetailedSection)
                     ' Comparing Count with Nothing tests for an empty collection.
                     If DetailedRebar.PolyBeams.Count = Nothing And DetailedRebar.MyRB Is Nothing Then 'default value are created properties are not symmetric
                         rebarIsSymmetric = True
@@ -263,9 +263,9 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
                 End If
                 If rebarIsSymmetric Then  'If you use the symmetric option the pile tend to rotate
-                    CO_YY = NonHelicalSections(SP.Li(iNH).NonHelicalIndex).GetChecks(BeamLoadYY, FS2)
+                    CO_YY = ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).GetChecks(BeamLoadYY, FS2)
                 Else
-                    CO_YY = NonHelicalSections(SP.Li(iNH).NonHelicalIndex).GetChecksYY(BeamLoadYY, FS2)
+                    CO_YY = ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex).GetChecksYY(BeamLoadYY, FS2)
                 End If
 
                 STRP.PYpileRES(iSTRP).McapXX = Math.Abs(Math.Min(CO(0).McapXbot, CO(0).McapXtop))
@@ -280,7 +280,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' for top and bottom. The MPL arrays are indexed by the non-helical index of the
                 ' segment, so they need an entry for every such index.
                 STRP.PYpileRES(iSTRP).VcapXX = CalcShearCap( _
-                                                            NonHelicalSections(SP.Li(iNH).NonHelicalIndex), _
+                                                            ModMain.NonHelicalSections(SP.Li(iNH).NonHelicalIndex), _
                                                             ConcreteCodes(DS.ConcCodeIndex), _
                                                             BeamLoadX(0), _
                                                             pileMy, _

@@ -27,7 +27,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' does not matter.
             BML2(0).Vx = Math.Max(Math.Abs(STRP.PYpileRES(iSTRP).VTOP_XX), Math.Abs(STRP.PYpileRES(iSTRP).VBOT_XX))
             BML2(0).Vy = Math.Max(Math.Abs(STRP.PYpileRES(iSTRP).VTOP_YY), Math.Abs(STRP.PYpileRES(iSTRP).VBOT_YY))
-            BML2(0).Mx = Math.Round(BML2(0).Mx, Project3D.GeneralInfo.RoundM)
+            BML2(0).Mx = Math.Round(BML2(0).Mx, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
             CC = DSEC.GetChecks(BML2, LF)
 
             BMLYY(0) = BML2(0)
@@ -36,8 +36,8 @@ Partial Module MOD_PileSettlementAnalysis
             ' reads the McapX fields of CCYY.
             Mod_Math.SwapValues(BMLYY(0).Mx, BMLYY(0).Myy)
             Mod_Math.SwapValues(BMLYY(0).Vx, BMLYY(0).Vy)
-            BMLYY(0).Mx = Math.Round(BMLYY(0).Mx, Project3D.GeneralInfo.RoundM)
-            BMLYY(0).Myy = Math.Round(BMLYY(0).Myy, Project3D.GeneralInfo.RoundM)
+            BMLYY(0).Mx = Math.Round(BMLYY(0).Mx, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
+            BMLYY(0).Myy = Math.Round(BMLYY(0).Myy, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
             If BMLYY(0).Vx = 0 Then BMLYY(0).Vx = 0.001
             If csec.Type = 4 Then
                 ' For section type 4 with no PolyBeams and at most one MyRB entry, the swapped Y
@@ -492,7 +492,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim rTL As Double
                 MyXL.Add_SimpleText("Pile has a mechanical connection (bolts etc) for tension.")
                 TcapqF = HA.QyMechanical
-                MyXL.Add_SimpleEqual("Nominal mechanical capacity P","mech", Math.Round(TcapqF,Project3D.GeneralInfo.RoundF) ,Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("Nominal mechanical capacity P","mech", Math.Round(TcapqF,MOD_3D_Project.Project3D.GeneralInfo.RoundF) ,MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 rTL = SC.Rtb
                 rTL= HAA.MyTB.AllSTR
                 MyXL.Add_SimpleEqual("Design stress factor "&Mod_Math.GREEK_ALPHA,"des", Math.Round(rTL,3) ," defined at helical section.")
@@ -501,10 +501,10 @@ Partial Module MOD_PileSettlementAnalysis
                 ' nor ultimate is ever raised.
                 rTL = Math.Min(rTL, 1)
                 TcapS = rTL * HA.QyMechanical
-                MyXL.Add_TwoParameterMultiply("Design mechanical capacity P","CAP.MECH.DES", Mod_Math.GREEK_ALPHA,"des","P","mech" ,Math.Round(TcapS,Project3D.GeneralInfo.RoundF) ,Project3D.GeneralInfo.UnitF)
+                MyXL.Add_TwoParameterMultiply("Design mechanical capacity P","CAP.MECH.DES", Mod_Math.GREEK_ALPHA,"des","P","mech" ,Math.Round(TcapS,MOD_3D_Project.Project3D.GeneralInfo.RoundF) ,MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 If  TcapS < RES.PallSTR(MyN)
                     MyXL.Add_SimpleText("Structural pile capacity controlled from mechanical strength.")
-                    MyXL.Add_SimpleEqual("P","DES.STR", Math.Round(TcapS,Project3D.GeneralInfo.RoundF) ,Project3D.GeneralInfo.UnitF)
+                    MyXL.Add_SimpleEqual("P","DES.STR", Math.Round(TcapS,MOD_3D_Project.Project3D.GeneralInfo.RoundF) ,MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 Else
                     MyXL.Add_SimpleText("Mechanical strength does not control structural pile capacity.")
                 End If

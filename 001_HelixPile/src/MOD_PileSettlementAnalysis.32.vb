@@ -97,8 +97,8 @@ Partial Module MOD_PileSettlementAnalysis
                 ' interior and skips the end points shared with neighbouring sections.
                 Li = SP.Li(i - 1).Li + 0.001
                 Lf = SP.Li(i - 1).Lf - 0.001
-                If NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).SectionType = NonHelicalSectionType.PileSteelElement Then
-                    Dim mycsec As ConcreteSection = NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection
+                If ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).SectionType = NonHelicalSectionType.PileSteelElement Then
+                    Dim mycsec As ConcreteSection = ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection
                     ' Concrete-filled steel sections also pass the internal and external
                     ' concrete areas, Fc and rock confinement.
                     If mycsec.SteelSecHasConc = True Then
@@ -109,9 +109,9 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim ExtConc As Double = mycsec.SteelSection_ExternalConcreteArea
                         Dim IntConc As Double = mycsec.SteelSection_InternalConcreteArea
                         ConfinedInRock = IsConfinedInRock(RES.StressPoints(MyN), ContinuumStartIndex, ContinuumEndIndex)
-                        Pcaps.Add(AxialCapacityWithPileSTRcodeSteel(SP, LoadType, C, MyI, NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getSteelSection, NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML, IntConc, ExtConc, mycsec.Fc, ConfinedInRock))
+                        Pcaps.Add(AxialCapacityWithPileSTRcodeSteel(SP, LoadType, C, MyI, ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getSteelSection, ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML, IntConc, ExtConc, mycsec.Fc, ConfinedInRock))
                     Else
-                        Pcaps.Add(AxialCapacityWithPileSTRcodeSteel(SP, LoadType, C, MyI, NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getSteelSection, NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML))
+                        Pcaps.Add(AxialCapacityWithPileSTRcodeSteel(SP, LoadType, C, MyI, ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getSteelSection, ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML))
                     End If
 
                 Else
@@ -120,7 +120,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Dim ContinuumEndIndex As Integer
                     GetNodeIndexes(ContinuumStartIndex, ContinuumEndIndex, RES.StressPoints(MyN), Li, Lf)
                     ConfinedInRock = IsConfinedInRock(RES.StressPoints(MyN), ContinuumStartIndex, ContinuumEndIndex)
-                    Pcaps.Add(AxialCapacityWithPileSTRcodeConcTimb(HA, SP, LoadType, C, MyI, NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection, MyXML, ConfinedInRock, 0))
+                    Pcaps.Add(AxialCapacityWithPileSTRcodeConcTimb(HA, SP, LoadType, C, MyI, ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection, MyXML, ConfinedInRock, 0))
                 End If
             Next
             ' Stress point capacities may be added to Pcaps, so they also count toward the

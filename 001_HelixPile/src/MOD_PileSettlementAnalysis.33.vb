@@ -53,16 +53,16 @@ Partial Module MOD_PileSettlementAnalysis
                 ' 4, for example H = 0.3 gives about 0.0707.
                 If Atapered > 0 Then As1 = Atapered '//use if cross sectio is tapered, not used yet
 
-                Fc = Timber(CSEC.TimberMatIndex).Fc
+                Fc = ModMain.Timber(CSEC.TimberMatIndex).Fc
                 ' Uplift uses timber tension strength in place of compression strength before the
                 ' code factor is applied.
-                If LoadType < 0 Then Fc = Timber(CSEC.TimberMatIndex).Ft(0)
+                If LoadType < 0 Then Fc = ModMain.Timber(CSEC.TimberMatIndex).Ft(0)
                 Fy = C.ReturnDesignFy_Material(LoadType, MyI, Fc, SP, CSEC.H, 9, False, "f", "c.timb.des", MyXML)
 
                 ' A returned stress of zero means the code gives no timber value, so a fixed
                 ' fraction of the compression strength is used.
                 If Fy = 0 Then
-                    Fy = 0.33 * Timber(CSEC.TimberMatIndex).Fc
+                    Fy = 0.33 * ModMain.Timber(CSEC.TimberMatIndex).Fc
                     MyXML.Add_SimpleEqual("Code does not prescribe a design stress for timber: use 0.33 fc, f", "c.timb", Math.Round(Fy, MyI.RoundF), MyI.UnitF)
                 Else
                     MyXML.Add_SimpleEqual("f", "c.timb.des", Math.Round(Fy, MyI.RoundF + 1), MyI.UnitFy & " allowable axial timber strength with only Ckf factor")

@@ -99,7 +99,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim RES As New List(Of Double)
             With SP
                 For z = 1 To .Li.Count
-                    RES.Add(AxialCapacityUltStructuralCodes(SP, NonHelicalSections(.Li(z - 1).NonHelicalIndex), LoadType, C, S, MyI, TD, False, 1.0, False, 0, 0.0F))
+                    RES.Add(AxialCapacityUltStructuralCodes(SP, ModMain.NonHelicalSections(.Li(z - 1).NonHelicalIndex), LoadType, C, S, MyI, TD, False, 1.0, False, 0, 0.0F))
                 Next
             End With
 
@@ -124,7 +124,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim RES As New List(Of Double)
             With SP
                 For z = 1 To .Li.Count
-                    RES.Add(AxialCapacityUltStructuralCodes(SP, NonHelicalSections(.Li(z - 1).NonHelicalIndex), LoadType, C, S, MyI, TD, OptUseFS, FS, False, 0, 0.0F))
+                    RES.Add(AxialCapacityUltStructuralCodes(SP, ModMain.NonHelicalSections(.Li(z - 1).NonHelicalIndex), LoadType, C, S, MyI, TD, OptUseFS, FS, False, 0, 0.0F))
                 Next
             End With
 
@@ -249,32 +249,32 @@ Partial Module MOD_PileSettlementAnalysis
                         ' use 1 pier equals 1 rebar for capacity check.
 
                         If SP.Li(i - 1).IsTampered Then
-                            If NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).SectionType = 4 Then
-                                Dim STR_Length As Double = NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged, dL, SP.Li(i - 1).PreviousSection, True)
+                            If ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).SectionType = 4 Then
+                                Dim STR_Length As Double = ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getAbearing(SP.PileTipIsPlugged, dL, SP.Li(i - 1).PreviousSection, True)
                                 Dim temp As Boolean = False
                                 ' Soil type 5 is the rock type that IsConfinedInRock uses. Here it
                                 ' switches the external concrete to the rock-confined stress code.
                                 If STRP.SL(index - 1).SoilType = 5 Then temp = True
                                 STRP.PYpileRES(index - 1).Pcap = AxialCapacityWithPileSTRcodeConcTimb(HA, SP, LoadType, C, MyI,
-                                                                            NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection,
+                                                                            ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection,
                                                                             MyXML,
                                                                             temp, STR_Length)
 
-                            ElseIf NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).SectionType = 3 Then
+                            ElseIf ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).SectionType = 3 Then
                                 Dim temp As Boolean = False
                                 If STRP.SL(index - 1).SoilType = 5 Then temp = True
 
-                                Dim Ac_int As Double = NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection.SteelSection_InternalConcreteArea
-                                Dim Ac_ext As Double = NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection.SteelSection_ExternalConcreteArea
+                                Dim Ac_int As Double = ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection.SteelSection_InternalConcreteArea
+                                Dim Ac_ext As Double = ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection.SteelSection_ExternalConcreteArea
                                 STRP.PYpileRES(index - 1).Pcap = AxialCapacityWithPileSTRcodeSteel(SP, LoadType, C, MyI,
-                                                                                NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection.getSteelSection,
-                                                                                NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML,
-                                                                                Ac_int, Ac_ext, NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection.Fc, temp)
+                                                                                ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection.getSteelSection,
+                                                                                ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML,
+                                                                                Ac_int, Ac_ext, ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getConcreteSection.Fc, temp)
 
                             Else
                                 STRP.PYpileRES(index - 1).Pcap = AxialCapacityWithPileSTRcodeSteel(SP, LoadType, C, MyI,
-                                                                                NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getSteelSection(dL, SP.Li(i - 1).PreviousSection, True),
-                                                                                NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML)
+                                                                                ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getSteelSection(dL, SP.Li(i - 1).PreviousSection, True),
+                                                                                ModMain.NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML)
 
                             End If
 
@@ -360,7 +360,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Next
 
                 '   Use Section Beginning Elevation
-                MyDEPTH = Y_SurfaceGeneral(Ymy, HP.X, DS)
+                MyDEPTH = ModMain.Y_SurfaceGeneral(Ymy, HP.X, DS)
 
                 Dim t_fr(N0) As Double
                 Dim NORMAL_EFF As Double

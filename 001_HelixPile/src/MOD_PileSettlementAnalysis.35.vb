@@ -17,7 +17,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' SPT or CPT is on.
             If HA.LateralAssume.EstimatePropertiesFromSPTOrCPT = True Then
                 For i = 0 To STRP.SL.GetUpperBound(0)
-                    MySPT.SetLateralAnalysisParametersAtElevation(STRP.SL(i), Project3D.GeneralInfo.UnitSystem)
+                    MySPT.SetLateralAnalysisParametersAtElevation(STRP.SL(i), MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Next
             End If
         End Sub
@@ -27,7 +27,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             If HA.LateralAssume.EstimatePropertiesFromSPTOrCPT = True Then
                 For i = 0 To STRP.SL.GetUpperBound(0)
-                    MyDCP.SetLateralAnalysisParametersAtElevation(STRP.SL(i), Project3D.GeneralInfo.UnitSystem)
+                    MyDCP.SetLateralAnalysisParametersAtElevation(STRP.SL(i), MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Next
             End If
         End Sub
@@ -45,7 +45,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Exit For
                 End If
             Next
-            Dim EL_surf As Double = Y_SurfaceGeneral(MyN, HP.X, DS)
+            Dim EL_surf As Double = ModMain.Y_SurfaceGeneral(MyN, HP.X, DS)
             ' Depths are measured from the top elevation of layer 1 of the section's boring, not
             ' from the section surface.
             EL_surf = P3.Borings(DS.BoringIndex).MyLayers(1).EL
@@ -142,7 +142,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     Dim MyCSect As concreteSection
                     ' Each stress point reads the section it belongs to through NHsectionID.
-                    MyCSect = NonHelicalSections(STRP.NHsectionID(i)).getConcreteSection
+                    MyCSect = ModMain.NonHelicalSections(STRP.NHsectionID(i)).getConcreteSection
                     Dim Ptype As Integer = MyCSect.Type
 
                     STRP.tf_shaft(i) = (MyLPC.Return_fs(Ptype, STRP.SL(i).qC, STRP.SL(i), DS.ProjectInfo))
@@ -157,7 +157,7 @@ Partial Module MOD_PileSettlementAnalysis
             For i = 0 To STRP.SL.GetUpperBound(0)
                 If STRP.SL(i).qC >= 0 Then
                     Dim MyCSect As concreteSection
-                    MyCSect = NonHelicalSections(STRP.NHsectionID(i)).getConcreteSection
+                    MyCSect = ModMain.NonHelicalSections(STRP.NHsectionID(i)).getConcreteSection
                     Dim Ptype As Integer = MyCSect.Type
 
                     STRP.tf_shaft(i) = MyFHW.Return_fsBase_FHWA(STRP.SL(i).qC, STRP.SL(i).SoilType, DS.ProjectInfo, PercentP)
@@ -181,7 +181,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 If STRP.SL(i).qC >= 0 Then
                     Dim MyCSect As concreteSection
-                    MyCSect = NonHelicalSections(STRP.NHsectionID(i)).getConcreteSection
+                    MyCSect = ModMain.NonHelicalSections(STRP.NHsectionID(i)).getConcreteSection
                     Dim Ptype As Integer = 0
                     ' Ptype 2 covers an external casing or a driven steel pipe without concrete
                     ' fill; every other section uses 0.
@@ -199,7 +199,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim MyELF As New CPT_Elsami_Fellenious_Method
             ' The pile diameter is taken from the section of the first stress point only and is
             ' applied to all points.
-            Dim Dpile As Double = NonHelicalSections(STRP.NHsectionID(0)).getD
+            Dim Dpile As Double = ModMain.NonHelicalSections(STRP.NHsectionID(0)).getD
             Dim topvert As Integer
             Dim DEPTHCPT As Double
             For i = 1 To STRP.SVeff.GetUpperBound(0)
@@ -212,7 +212,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dpile *= DS.ProjectInfo.ConvDX
             For i = 0 To STRP.SL.GetUpperBound(0)
                 If STRP.SL(i).qC >= 0 Then
-                    DEPTHCPT = Y_SurfaceGeneral(MyN1, STRP.X(i), DS) - STRP.Z(i)
+                    DEPTHCPT = ModMain.Y_SurfaceGeneral(MyN1, STRP.X(i), DS) - STRP.Z(i)
                     ' Only points at or below the ground surface get shaft friction.
                     If DEPTHCPT >= 0 Then
                         STRP.tf_shaft(i) = MyELF.Returnfs(STRP.SL(i).qS, STRP.SL(i).qC, DS.ProjectInfo, HA.CPT_fs_PercentToUpper, DEPTHCPT, Dpile)
@@ -224,7 +224,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Sub AdjustStressDesignShearCPT_DUCTILE_DRIVEN_TRM(ByVal MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As General_SoilCode, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             Dim MyDRIV As New CPT_DIP_TRM_Piles
-            Dim Dpile As Double = NonHelicalSections(STRP.NHsectionID(0)).getD
+            Dim Dpile As Double = ModMain.NonHelicalSections(STRP.NHsectionID(0)).getD
             Dim topvert As Integer
             Dim DEPTHCPT As Double
             For i = 1 To STRP.SVeff.GetUpperBound(0)
@@ -237,7 +237,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dpile *= DS.ProjectInfo.ConvDX
             For i = 0 To STRP.SL.GetUpperBound(0)
                 If STRP.SL(i).qC >= 0 Then
-                    DEPTHCPT = Y_SurfaceGeneral(MyN1, STRP.X(i), DS) - STRP.Z(i)
+                    DEPTHCPT = ModMain.Y_SurfaceGeneral(MyN1, STRP.X(i), DS) - STRP.Z(i)
                     If DEPTHCPT >= 0 Then
 
                         STRP.tf_shaft(i) = MyDRIV.Returnfs(STRP.SL(i).SoilType, STRP.SL(i).qC, DS.ProjectInfo, HA.CPT_fs_PercentToUpper, DEPTHCPT, STRP.SL(i).SVeff)
@@ -251,10 +251,10 @@ Partial Module MOD_PileSettlementAnalysis
             For i = 0 To STRP.SL.GetUpperBound(0)
                 If STRP.SL(i).qC >= 0 Then
                     Dim MyCSect As concreteSection
-                    MyCSect = NonHelicalSections(STRP.NHsectionID(i)).getConcreteSection
+                    MyCSect = ModMain.NonHelicalSections(STRP.NHsectionID(i)).getConcreteSection
                     Dim Ptype As Integer = MyCSect.Type
                     Dim MySu As Double = STRP.SL(i).Su
-                    Dim DEpthc As Double = Y_SurfaceGeneral(MyN1, STRP.X(i), DS) - STRP.Z(i)
+                    Dim DEpthc As Double = ModMain.Y_SurfaceGeneral(MyN1, STRP.X(i), DS) - STRP.Z(i)
                     Dim indxI As Integer = MyCPT.FindIndexAtDepth(DEpthc)
                     Dim IsClay As Boolean = False
                     ' When a CPT sample exists, its mean Su decides clay (Su > 0) and replaces the
@@ -278,10 +278,10 @@ Partial Module MOD_PileSettlementAnalysis
             Dim TGALV As Double = SP.Tgalvanize
             ' TGALV is the coating thickness scaled into the length unit of the loss formulas.
             ' Tgalvanize itself is still used unscaled for the > 0 and = 0 checks below.
-            If GeneralInfo.UnitSystem = 1 Then
+            If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Then
                 TGALV *= 0.001
             Else
-                TGALV *= 0.1 * UnitConvert(1).Dx / UnitConvert(GeneralInfo.UnitSystem - 1).Dx
+                TGALV *= 0.1 * UnitConvert(1).Dx / UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).Dx
             End If
 
             Dim LOSSGAL As Double
@@ -294,13 +294,13 @@ Partial Module MOD_PileSettlementAnalysis
                 Case 0  'ICC-AC358
 
                     If SP.Tgalvanize > 0 AndAlso SP.ProtectionType = 0 Then
-                        LOSSGAL = ThicknessLoss_ICC_AC358(SP.ProtectionType, HA.TimeDesign, Project3D.GeneralInfo)
+                        LOSSGAL = ThicknessLoss_ICC_AC358(SP.ProtectionType, HA.TimeDesign, MOD_3D_Project.Project3D.GeneralInfo)
                         ' Zinc loss is capped at twice the coating. The design time left after
                         ' that much zinc is gone, TIMEV, is charged as bare steel loss (type 1).
                         If LOSSGAL > TGALV * 2 Then
                             LOSSGAL = TGALV * 2
-                            TIMEV = HA.TimeDesign - TimeFrom_ThicknessLoss_ICC_AC358(SP.ProtectionType, TGALV * 2, Project3D.GeneralInfo)
-                            LOSSSTEEL = ThicknessLoss_ICC_AC358(1, TIMEV, Project3D.GeneralInfo)
+                            TIMEV = HA.TimeDesign - TimeFrom_ThicknessLoss_ICC_AC358(SP.ProtectionType, TGALV * 2, MOD_3D_Project.Project3D.GeneralInfo)
+                            LOSSSTEEL = ThicknessLoss_ICC_AC358(1, TIMEV, MOD_3D_Project.Project3D.GeneralInfo)
                         End If
                         'add both the upper and lower plates
                         LOSSGAL *= 0.5
@@ -309,19 +309,19 @@ Partial Module MOD_PileSettlementAnalysis
                     ' design time. For coated type 0 this branch is skipped, so the steel loss
                     ' from the zinc step above is kept.
                     If SP.ProtectionType = 1 Or SP.Tgalvanize = 0 Or SP.ProtectionType = 2 Then
-                        LOSSSTEEL = ThicknessLoss_ICC_AC358(SP.ProtectionType, HA.TimeDesign, Project3D.GeneralInfo)
+                        LOSSSTEEL = ThicknessLoss_ICC_AC358(SP.ProtectionType, HA.TimeDesign, MOD_3D_Project.Project3D.GeneralInfo)
                     Else
 
                     End If
 
                 Case 1  '1997 AASHTO method
                     If SP.Tgalvanize > 0 AndAlso SP.ProtectionType = 0 Then
-                        LOSSGAL = ThicknessLoss_AASHTO_Galvanizing(HA.TimeDesign, Project3D.GeneralInfo)
+                        LOSSGAL = ThicknessLoss_AASHTO_Galvanizing(HA.TimeDesign, MOD_3D_Project.Project3D.GeneralInfo)
                         ' Once zinc loss passes the coating, the time remaining after 2 × TGALV of
                         ' zinc counts as bare steel loss, taken times two.
                         If LOSSGAL > SP.Tgalvanize Then
-                            TIMEV = HA.TimeDesign - TimeFrom_ThicknessLossGalvanizing_AASHTO(TGALV * 2, Project3D.GeneralInfo)
-                            LOSSSTEEL = ThicknessLoss_AASHTO_BareSteel(TIMEV, Project3D.GeneralInfo) * 2
+                            TIMEV = HA.TimeDesign - TimeFrom_ThicknessLossGalvanizing_AASHTO(TGALV * 2, MOD_3D_Project.Project3D.GeneralInfo)
+                            LOSSSTEEL = ThicknessLoss_AASHTO_BareSteel(TIMEV, MOD_3D_Project.Project3D.GeneralInfo) * 2
                         End If
 
                     End If
@@ -332,23 +332,23 @@ Partial Module MOD_PileSettlementAnalysis
                             ' example, 50 gives 34, and anything up to 16 gives 0.
                             TIMEN = Max(0.0#, TIMEN - 16)
                         End If
-                        LOSSSTEEL = ThicknessLoss_AASHTO_BareSteel(TIMEN, Project3D.GeneralInfo) * 2
+                        LOSSSTEEL = ThicknessLoss_AASHTO_BareSteel(TIMEN, MOD_3D_Project.Project3D.GeneralInfo) * 2
                     Else
 
                     End If
 
 
                 Case 2 ' 2159-2009
-                    LOSSSTEEL = ThicknessLoss_AS_2159_2009(HA.ExposureClassification, HA.TimeDesign, Project3D.GeneralInfo)
+                    LOSSSTEEL = ThicknessLoss_AS_2159_2009(HA.ExposureClassification, HA.TimeDesign, MOD_3D_Project.Project3D.GeneralInfo)
             End Select
             ' SectionType 1 takes only half of the steel loss.
             If H.SectionType = 1 Then LOSSSTEEL *= 0.5
 
             'COnvert everything to unit preference of lengths
-            If GeneralInfo.UnitSystem = 1 Then
+            If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Then
                 LOSSGAL *= 1000
             Else
-                LOSSGAL *= 10 * UnitConvert(GeneralInfo.UnitSystem - 1).Dx / UnitConvert(1).Dx
+                LOSSGAL *= 10 * UnitConvert(MOD_3D_Project.GeneralInfo.UnitSystem - 1).Dx / UnitConvert(1).Dx
             End If
 
             RES.TlossSteel(MyN) = LOSSSTEEL
@@ -361,16 +361,16 @@ Partial Module MOD_PileSettlementAnalysis
             MyXL.Add_SimpleText("Examine capacity loss due to corrosion")
             ' The diameter shrinks by half the steel loss.
             DP -= RES.TlossSteel(MyN) * 0.5
-            MyXL.Add_SimpleEqual("Initial pile size D", "pile", CStr(Round(H.Dp, Project3D.GeneralInfo.RoundDX)), Project3D.GeneralInfo.UnitD)
-            MyXL.Add_TwoParameterSubtract("D", "new", "D", "pile", "0.5 T", "loss.steel", CStr(Round(DP, Project3D.GeneralInfo.RoundDX)), Project3D.GeneralInfo.UnitD & " effective pile size.")
+            MyXL.Add_SimpleEqual("Initial pile size D", "pile", CStr(Round(H.Dp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)), MOD_3D_Project.Project3D.GeneralInfo.UnitD)
+            MyXL.Add_TwoParameterSubtract("D", "new", "D", "pile", "0.5 T", "loss.steel", CStr(Round(DP, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)), MOD_3D_Project.Project3D.GeneralInfo.UnitD & " effective pile size.")
             If H.SectionType = 1 Then
                 ' A SectionType 1 section is treated as solid: its thickness becomes the radius,
                 ' so it only reaches zero when the diameter is consumed.
                 TP = DP / 2
             Else
                 TP -= RES.TlossSteel(MyN)
-                MyXL.Add_SimpleEqual("Initial pile section thickness T", "pile", CStr(Round(H.Tp, Project3D.GeneralInfo.RoundDX)), Project3D.GeneralInfo.UnitD)
-                MyXL.Add_TwoParameterSubtract("T", "new", "T", "pile", "T", "loss.steel", CStr(Round(TP, Project3D.GeneralInfo.RoundDX)), Project3D.GeneralInfo.UnitD & " effective pile thickness.")
+                MyXL.Add_SimpleEqual("Initial pile section thickness T", "pile", CStr(Round(H.Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)), MOD_3D_Project.Project3D.GeneralInfo.UnitD)
+                MyXL.Add_TwoParameterSubtract("T", "new", "T", "pile", "T", "loss.steel", CStr(Round(TP, MOD_3D_Project.Project3D.GeneralInfo.RoundDX)), MOD_3D_Project.Project3D.GeneralInfo.UnitD & " effective pile thickness.")
             End If
             ' A fully corroded section has no structural capacity. The routine exits before any
             ' area ratio is reported.
@@ -407,8 +407,8 @@ Partial Module MOD_PileSettlementAnalysis
 
             RES.PultSTR(MyN) *= RAT
             RES.PallSTR(MyN) *= RAT
-            MyXL.Add_TwoParameterMultiply("P", "CAP.STR.ULT", "RAT", "areas", "P", "CAP.STR.ULT.NoCorrosion", CStr(Round(RES.PultSTR(MyN), Project3D.GeneralInfo.RoundF)), GeneralInfo.UnitF, CStr(Round(RAT, 3)), (CStr(Round(PP, Project3D.GeneralInfo.RoundF)) & GeneralInfo.UnitF))
-            MyXL.Add_TwoParameterMultiply("P", "CAP.STR.DES", "RAT", "areas", "P", "CAP.STR.DES.NoCorrosion", CStr(Round(RES.PallSTR(MyN), Project3D.GeneralInfo.RoundF)), GeneralInfo.UnitF & " (design structural capacity)", CStr(Round(RAT, 3)), (CStr(Round(PA, Project3D.GeneralInfo.RoundF)) & GeneralInfo.UnitF))
+            MyXL.Add_TwoParameterMultiply("P", "CAP.STR.ULT", "RAT", "areas", "P", "CAP.STR.ULT.NoCorrosion", CStr(Round(RES.PultSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.GeneralInfo.UnitF, CStr(Round(RAT, 3)), (CStr(Round(PP, MOD_3D_Project.Project3D.GeneralInfo.RoundF)) & MOD_3D_Project.GeneralInfo.UnitF))
+            MyXL.Add_TwoParameterMultiply("P", "CAP.STR.DES", "RAT", "areas", "P", "CAP.STR.DES.NoCorrosion", CStr(Round(RES.PallSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.GeneralInfo.UnitF & " (design structural capacity)", CStr(Round(RAT, 3)), (CStr(Round(PA, MOD_3D_Project.Project3D.GeneralInfo.RoundF)) & MOD_3D_Project.GeneralInfo.UnitF))
         End Sub
 
 #End Region
@@ -511,10 +511,10 @@ Partial Module MOD_PileSettlementAnalysis
             FINALOSS *= Max(timeDes, 0.0#)
             FINALOSS *= 0.1   'mm to cm
 
-            If MyI.UnitSystem = UnitConversion.enumUnitSystem.SI Then
+            If MyI.UnitSystem = ModMain.UnitConversion.enumUnitSystem.SI Then
             Else
                 ' Only non-SI projects convert from cm; SI returns cm as is.
-                Dim UC As UnitConversion = DetermineUnitConvertor(UnitConvert(1), UnitConvert(MyI.UnitSystem - 1))
+                Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(UnitConvert(1), UnitConvert(MyI.UnitSystem - 1))
                 FINALOSS *= (UC.Dx)
             End If
             Return FINALOSS

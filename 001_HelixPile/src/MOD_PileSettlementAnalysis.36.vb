@@ -18,7 +18,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' The boring is picked where the pile meets the ground surface in this stage, not at
             ' the pile's stored X.
             X = SP.PileSurfaceIntersect(iST, DS).X
-            Dim B As Boring = DS.BoringAtX(X, iST, P3.Soils)
+            Dim B As BoringHelpers.Boring = DS.BoringAtX(X, iST, P3.Soils)
 
             Dim i As Integer = SP.Index
             ' Non-helical piles always read their anchor data from HelicalAnchors(0).
@@ -43,7 +43,7 @@ Partial Module MOD_PileSettlementAnalysis
                 PY.inputGeneral(.LateralAssume, LatAnalysisType)
             End With
 
-            ELwater = Water_EL(iST, X, DS, iWater)
+            ELwater = MODwater.Water_EL(iST, X, DS, iWater)
             MyScratch.WriteMSG("c. Add water table")
             PY.addWaterTable(ELwater, DS.Water.g)
 
@@ -140,7 +140,7 @@ Partial Module MOD_PileSettlementAnalysis
                 P2.GenerateMeshSingle(ModDIR3)
                 P2.AddSoilPostProcessing(RES.soilMeshResults, iST)
 
-                Dim FP As New FootingPile
+                Dim FP As New MOD_Footings.FootingPile
                 FP.MyPile.MyPile = SP
                 FP.localX = 0#
                 FP.localY = 0#
@@ -148,7 +148,7 @@ Partial Module MOD_PileSettlementAnalysis
                 FP.MyPile.MyLoads = MyAxLoads
                 FP.MyPile.myLoadsTrap = MyLoadsTrap
 
-                Dim TLL As New List(Of FootingPile)
+                Dim TLL As New List(Of MOD_Footings.FootingPile)
                 TLL.Add(FP)
                 P2.recordTclModelSingle(ModDIR7, "PilegroupAnalysis", TLL, iST, RES.soilMeshResults(iST), FS_RES, HA.LateralAssume, LatAnalysisType)
             End If
@@ -158,7 +158,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             If OptRecalcCap = True Then
                 MyScratch.WriteMSG("k. Recalculate structural capacity")
-                CalculateStructuralCapacityWithCodesStressPoints(iST, SP, DS, HelicalAnchors, RES.StressPoints(iST), HA, RES, MyAxLoads, True, OptPassCriticalToRES)
+                CalculateStructuralCapacityWithCodesStressPoints(iST, SP, DS, ModMain.HelicalAnchors, RES.StressPoints(iST), HA, RES, MyAxLoads, True, OptPassCriticalToRES)
 
             End If
 
@@ -236,7 +236,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' When no profile applies or profiles are not used, a new profile is built with a
                 ' copy of stage 0 settings.
                 If OptUsePileProfileSettings Then
-                    PA = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, PileAnalysisProfiles)
+                    PA = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
                 End If
                 If OptUsePileProfileSettings = False Or PA Is Nothing Then
                     PA = New PIleAnalysisProfile(DS.ProjectInfo)

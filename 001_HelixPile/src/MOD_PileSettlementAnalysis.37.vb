@@ -120,7 +120,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If OptUsePileProfileSettings = True Then
 
                     'changes from pile to pile
-                    f2PRO = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, PileAnalysisProfiles)
+                    f2PRO = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                 End If
 
@@ -202,7 +202,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 Dim xplace As Double = F.Piles(i2).MyPile.X
                 ' The boring is taken at the pile's x position with y fixed at 0.
-                Dim Boring1 As Boring = DS.BoringAtX(xplace, 0, MySoils)
+                Dim Boring1 As BoringHelpers.Boring = DS.BoringAtX(xplace, 0, MySoils)
 
                 Dim H22 As List(Of Helical_Analysis_Settings) = SetPileGroupHelicalAssumptionsListForFTpile(F.Piles(i2), F, DS, OptUsePileProfileSettings)
 
@@ -342,7 +342,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If OptUsePileProfileSettings = True Then
 
                     'changes from pile to pile
-                    f2PRO = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, PileAnalysisProfiles)
+                    f2PRO = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                 End If
 
@@ -409,7 +409,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Next
 
                 Dim xplace As Double = F.Piles(i2).MyPile.X
-                Dim Boring1 As Boring = DS.BoringAtX(xplace, 0, MySoils)
+                Dim Boring1 As BoringHelpers.Boring = DS.BoringAtX(xplace, 0, MySoils)
 
                 Dim H22 As List(Of Helical_Analysis_Settings) = SetPileGroupHelicalAssumptionsListForFTpile(F.Piles(i2), F, DS, OptUsePileProfileSettings)
 
@@ -514,7 +514,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ' With profiles enabled, an applicable profile must exist for the pile's install
                 ' method, because f2 is used without a Nothing check.
-                Dim f2 As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.MyPile.MyPile.PileInstallMethod, PileAnalysisProfiles)
+                Dim f2 As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.MyPile.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                 'create FOUNTATION analysis Method - same for every pile???
                 f2.H.LateralAssume.AnalysisType = 0      'user defined group

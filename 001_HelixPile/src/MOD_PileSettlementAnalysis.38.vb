@@ -18,7 +18,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             If UseProfiles = True Then
                 For i = 0 To F.Piles.Count - 1 Step 1
-                    Dim pile As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, PileAnalysisProfiles)
+                    Dim pile As PileAnalysisProfile = PileAnalysisProfile.ReturnApplicableAnalysisProfile(F.Piles(i).MyPile.MyPile.PileInstallMethod, MOD_PIleAnalysisProfile.PileAnalysisProfiles)
 
                     pile.H.LateralAssume.AnalysisType = PyAnalysis_Type.NONE
                     pile.H.LateralAssume.HeadIsFixedForRotation = F.PilesAreFixed
@@ -102,7 +102,7 @@ Partial Module MOD_PileSettlementAnalysis
                 x = Locj.X
 
 
-                Dim Bor As Boring = DS.BoringAtX(x, iST, MySoils)
+                Dim Bor As BoringHelpers.Boring = DS.BoringAtX(x, iST, MySoils)
 
 
                 Dim myind As Integer = SP(i).MyPile.MyPile.Index
@@ -226,7 +226,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim wt As Double
 
                 Dim INDWAt As Integer
-                wt = Water_EL(iST, x, DS, INDWAt)
+                wt = MODwater.Water_EL(iST, x, DS, INDWAt)
 
                 MyP.addWaterTable(wt, DS.Water.g)
 
@@ -248,7 +248,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' The correction is referenced to the top of the first layer.
                     MyP.ImplementGeorgiadisCorrection(Bor.EL(1))
                 End If
-                MyP.addPileProperties(HelicalAnchors(myind), SP(i).MyPile.MyPile, SP(i).MyPile.MyRes)
+                MyP.addPileProperties(ModMain.HelicalAnchors(myind), SP(i).MyPile.MyPile, SP(i).MyPile.MyRes)
                 MyP.addPointDynamicLoads(MyAxLoads(i), iST)
 
                 ' Prestress is read from F.Piles(i) while the other data come from SP(i), so
@@ -284,7 +284,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Next
 
-            Dim pg As New Pilegroup
+            Dim pg As New MOD_PyPileGroup.Pilegroup
 
             Dim xv As New List(Of Single), xy As New List(Of Single)
 
@@ -299,10 +299,10 @@ Partial Module MOD_PileSettlementAnalysis
             Dim EX As Double
             ' Metric systems scale the modulus by the inverse square of the length conversion,
             ' because modulus is force per area. For example, ConvDX 2 gives EX 0.25.
-            If GeneralInfo.UnitSystem = UnitsEnum.SI Or GeneralInfo.UnitSystem = UnitsEnum.MKS Or GeneralInfo.UnitSystem = UnitsEnum.METRIC_DX Then
-                EX = 1.0 / (GeneralInfo.ConvDX() ^ 2)
+            If MOD_3D_Project.GeneralInfo.UnitSystem = UnitsEnum.SI Or MOD_3D_Project.GeneralInfo.UnitSystem = UnitsEnum.MKS Or MOD_3D_Project.GeneralInfo.UnitSystem = UnitsEnum.METRIC_DX Then
+                EX = 1.0 / (MOD_3D_Project.GeneralInfo.ConvDX() ^ 2)
             Else
-                EX = GeneralInfo.ConvE()
+                EX = MOD_3D_Project.GeneralInfo.ConvE()
             End If
 
             ' Loads are recalculated for all stages before their values are passed to the cap.
@@ -369,15 +369,15 @@ Partial Module MOD_PileSettlementAnalysis
             Dim gsteel As Double
             ' Concrete properties are the default. Only MaterialType 1 replaces them with
             ' steel.
-            Esteel = Concrete(F.ConcMatIndex).E()
-            Usteel = Concrete(F.ConcMatIndex).v()
-            gsteel = Concrete(F.ConcMatIndex).g()
+            Esteel = ModMain.Concrete(F.ConcMatIndex).E()
+            Usteel = ModMain.Concrete(F.ConcMatIndex).v()
+            gsteel = ModMain.Concrete(F.ConcMatIndex).g()
 
 
             If F.MaterialType = 1 Then
-                Esteel = Steel(F.SteelMatIndex).E()
-                Usteel = Steel(F.SteelMatIndex).v()
-                gsteel = Steel(F.SteelMatIndex).g()
+                Esteel = ModMain.Steel(F.SteelMatIndex).E()
+                Usteel = ModMain.Steel(F.SteelMatIndex).v()
+                gsteel = ModMain.Steel(F.SteelMatIndex).g()
             End If
             ' Only the modulus is converted by EX. Poisson's ratio and unit weight are passed
             ' unchanged.

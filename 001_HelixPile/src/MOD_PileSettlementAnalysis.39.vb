@@ -140,7 +140,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Call AdjustPYfactorsForLatAnalysisXY(Predyy(I2).Pred, AnlgY, iST, SP(I2).MyPile.MyPile.GetLength)
                     Pycv.inputGeneral(AnlgX, AnlgY, 0)
                 End If
-                Dim WT As Double = Water_EL(iST, PCX, DS, 0)
+                Dim WT As Double = MODwater.Water_EL(iST, PCX, DS, 0)
                 Pycv.addWaterTable(WT, DS.Water.g)
                 Dim I4 As Integer
                 ' Boring layers are 1-based. The last layer is given a bottom of -100000 so soil
@@ -158,7 +158,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If HA(I2).LateralAssume.IgnoreGeorgiadisCorrect = False Then
                     Pycv.ImplementGeorgiadisCorrection(BB.EL(1))
                 End If
-                Pycv.addPileProperties(HelicalAnchors(PID), SP(I2).MyPile.MyPile, SP(I2).MyPile.MyRes)
+                Pycv.addPileProperties(ModMain.HelicalAnchors(PID), SP(I2).MyPile.MyPile, SP(I2).MyPile.MyRes)
                 Pycv.addPointLoads(MyAxLoads(I2), iST)
                 Pycv.addPointDynamicLoads(MyAxLoads(I2), iST)
                 Pycv.addPrestress(F.Piles(I2).MyPile.MyPile.IsPrestressed(iST), F.Piles(I2).MyPile.MyPile.Prestress(iST), F.Piles(I2).MyPile.MyPile.Lfree)
@@ -197,10 +197,10 @@ Partial Module MOD_PileSettlementAnalysis
                 PDistY.Add(F.Piles(i5).MyPile.Y)
             Next
             Dim ECF As Double
-            If GeneralInfo.UnitSystem = UnitType.English Then
-                ECF = 1 / GeneralInfo.ConvDX ^ 2
+            If MOD_3D_Project.GeneralInfo.UnitSystem = UnitType.English Then
+                ECF = 1 / MOD_3D_Project.GeneralInfo.ConvDX ^ 2
             Else
-                ECF = GeneralInfo.ConvE
+                ECF = MOD_3D_Project.GeneralInfo.ConvE
             End If
             ' Uses the larger of the two load factors from the first code set. When AASHTO
             ' definitions exist, their live and dead maxima replace them.
@@ -250,7 +250,7 @@ Partial Module MOD_PileSettlementAnalysis
             P.slab.FEMslab = True
             ' The concrete modulus is multiplied by ECF. In English units this is 1/ConvDX^2;
             ' otherwise it is ConvE.
-            P.DefineSlabandPiles(GMSHdir, popPathX, F.T, (ECF * Concrete(F.ConcMatIndex).E), Concrete(F.ConcMatIndex).v, Concrete(F.ConcMatIndex).g, siViewLateral, PDistX, PDistY, F.IgnorePileCapWeight, F.x, F.y, F.z, F.THETA)
+            P.DefineSlabandPiles(GMSHdir, popPathX, F.T, (ECF * ModMain.Concrete(F.ConcMatIndex).E), ModMain.Concrete(F.ConcMatIndex).v, ModMain.Concrete(F.ConcMatIndex).g, siViewLateral, PDistX, PDistY, F.IgnorePileCapWeight, F.x, F.y, F.z, F.THETA)
             ' Soil for the mesh comes from the boring at the footing's X, not from each pile's
             ' boring.
             P.defineSoilMedium(DS.BoringAtX(F.x, iST, MySoils), DS.ProjectInfo, MySoils, F)

@@ -46,8 +46,8 @@ Partial Module MOD_PileSettlementAnalysis
                 RES.FxTension(IP) = Math.Min(MyL.TotalLoadZtension(IP), 0) 'Keep forces and moments as before trapezoidal loading
 
                 With MyXL(IP)
-                    .Add_SimpleEqual("F", "comp", Math.Round(RES.Fx(IP), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " total applied comp. force")
-                    .Add_SimpleEqual("F", "tension", Math.Round(RES.FxTension(IP), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " total applied tension force")
+                    .Add_SimpleEqual("F", "comp", Math.Round(RES.Fx(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " total applied comp. force")
+                    .Add_SimpleEqual("F", "tension", Math.Round(RES.FxTension(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " total applied tension force")
                 End With
 
                 ' Distributed axial loads are applied only when a trapezoidal group exists and
@@ -59,8 +59,8 @@ Partial Module MOD_PileSettlementAnalysis
                         AddTrapezoidalAxialLoadsToRequiredAxial(IP, DS, MyTrapLoads, RES.Fx(IP), RES.FxTension(IP))
 
                         With MyXL(IP)
-                            .Add_SimpleEqual("F", "comp", Math.Round(RES.Fx(IP), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " total applied comp. force with distributed axial")
-                            .Add_SimpleEqual("F", "tension", Math.Round(RES.FxTension(IP), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " total applied tension force with distributed axial")
+                            .Add_SimpleEqual("F", "comp", Math.Round(RES.Fx(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " total applied comp. force with distributed axial")
+                            .Add_SimpleEqual("F", "tension", Math.Round(RES.FxTension(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " total applied tension force with distributed axial")
                         End With
 
                     End If
@@ -78,12 +78,12 @@ Partial Module MOD_PileSettlementAnalysis
                         ' compression 120 becomes 130 and tension -50 becomes -40.
                         RES.Fx(IP) += PileWeight
                         With MyXL(IP)
-                            .Add_TwoParameterAdd("F", "comp", "F", "comp.ext", "F", "PILE.WEIGHT.DES.COMP", Math.Round(RES.Fx(IP), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " total applied comp. force")
+                            .Add_TwoParameterAdd("F", "comp", "F", "comp.ext", "F", "PILE.WEIGHT.DES.COMP", Math.Round(RES.Fx(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " total applied comp. force")
                         End With
 
                         RES.FxTension(IP) += PileWeight
                         With MyXL(IP)
-                            .Add_TwoParameterAdd("F", "tension", "F", "tension.ext", "F", "PILE.WEIGHT.DES.COMP", Math.Round(RES.FxTension(IP), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " total applied tension force")
+                            .Add_TwoParameterAdd("F", "tension", "F", "tension.ext", "F", "PILE.WEIGHT.DES.COMP", Math.Round(RES.FxTension(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " total applied tension force")
                         End With
                     End If
                 End If
@@ -95,7 +95,7 @@ Partial Module MOD_PileSettlementAnalysis
                     RES.StressCheckGEOcomp(IP) = Math.Max(RES.Fx(IP), 0) / RES.PallGEO(IP)
                     With MyXL(IP)
                         .Add_TwoParameterFractionExtended("Stress check RAT", "GEO.COMP", "F", "comp", "", "R", "GEO.DES.COMP", "", Math.Round(RES.StressCheckGEOcomp(IP), 3), " for geo. capacity in compression",
-                                                      Math.Round(RES.Fx(IP), Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(RES.PallGEO(IP), Project3D.GeneralInfo.RoundF))
+                                                      Math.Round(RES.Fx(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(RES.PallGEO(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
                     End With
                 Else
                     With MyXL(IP)
@@ -113,7 +113,7 @@ Partial Module MOD_PileSettlementAnalysis
                     RES.StressCheckGEOtension(IP) = Math.Abs(Math.Min(RES.FxTension(IP), 0)) / RES.PallGEOtension(IP)
                     With MyXL(IP)
                         .Add_TwoParameterFractionExtended("Stress check RAT", "GEO.TENSION", "F", "tension", "", "R", "GEO.DES.TENSION", "", Math.Round(RES.StressCheckGEOtension(IP), 3), " for geo. capacity in tension",
-                                                              Math.Round(Math.Abs(Math.Min(RES.FxTension(IP), 0)), Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(RES.PallGEOtension(IP), Project3D.GeneralInfo.RoundF))
+                                                              Math.Round(Math.Abs(Math.Min(RES.FxTension(IP), 0)), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(RES.PallGEOtension(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
                     End With
                 Else
                     ' For an auger pile with zero tension capacity, the tension ratio keeps
@@ -138,7 +138,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim UseExternalRC = True
                         Dim iExternalRC = -1
                         If SP.GeneralType = HpGeneralType.HPL_HELICAL Then
-                            If HelicalAnchors(SP.Index).HasExternalRC And SP.Lexternal > 0 Then
+                            If ModMain.HelicalAnchors(SP.Index).HasExternalRC And SP.Lexternal > 0 Then
                                 iExternalRC = RES.FindPointIndexFromTop(IP, SP.Lexternal)
                                 If iExternalRC >= 0 Then UseExternalRC = False 'iExternal Refers to an UPPER point
                             End If
@@ -147,7 +147,7 @@ Partial Module MOD_PileSettlementAnalysis
                             RES.StressCheckSTRcomp(IP) = Math.Max(RES.Fx(IP), 0) / RES.PallSTR(IP)
                             With MyXL(IP)
                                 .Add_TwoParameterFractionExtended("Stress check RAT", "STR.COMP", "F", "comp", "", "P", "CAP.COMP.STR.DES", "", Math.Round(RES.StressCheckSTRcomp(IP), 3), " structural check in compression",
-                                                                  Math.Round(Math.Max(RES.Fx(IP), 0), Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(RES.PallSTR(IP), Project3D.GeneralInfo.RoundF))
+                                                                  Math.Round(Math.Max(RES.Fx(IP), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(RES.PallSTR(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
                             End With
                         Else
                             'We have an RC section - examine capacity at helical and at RC -use worst case scenario
@@ -158,7 +158,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                             Dim RCaxial = RES.StressPoints(IP).PYpileRES(0).Pcap
                             With MyXL(IP)
-                                .Add_SimpleEqual("P", "CAP.COMP.STR.DES(RC)", Math.Round(RES.StressPoints(IP).PYpileRES(0).Pcap, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " RC capacity from slice analysis")
+                                .Add_SimpleEqual("P", "CAP.COMP.STR.DES(RC)", Math.Round(RES.StressPoints(IP).PYpileRES(0).Pcap, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " RC capacity from slice analysis")
                             End With
                             ' A zero RC capacity from the slice analysis falls back to PallSTR, so
                             ' StrCheck_RC never divides by zero.
@@ -166,7 +166,7 @@ Partial Module MOD_PileSettlementAnalysis
                             Dim StrCheck_RC = CompAxial / RCaxial
                             With MyXL(IP)
                                 .Add_TwoParameterFractionExtended("Stress check RAT", "STR.COMP.RC", "F", "comp.top", "", "P", "CAP.COMP.STR.DES(RC)", "", Math.Round(StrCheck_RC, 3), " structural check in compression",
-                                                             Math.Round(Math.Max(RES.Fx(IP), 0), Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(RCaxial, Project3D.GeneralInfo.RoundF))
+                                                             Math.Round(Math.Max(RES.Fx(IP), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(RCaxial, MOD_3D_Project.Project3D.GeneralInfo.RoundF))
                             End With
 
                             ' The force at the RC index and the force at the index before it are
@@ -177,13 +177,13 @@ Partial Module MOD_PileSettlementAnalysis
                                 XC = Math.Max(XC, RES.StressPoints(IP).PYpileRES(iExternalRC - 1).Paxial) 'Take forces to account for soil friction
                             End If
                             With MyXL(IP)
-                                .Add_SimpleEqual("F", "x.BOT", Math.Round(XC, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & "force at end of RC section")
-                                .Add_SimpleEqual("P", "CAP.COMP.STR.DES(HEL)", Math.Round(RES.PallSTR(IP), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " helical only capacity")
+                                .Add_SimpleEqual("F", "x.BOT", Math.Round(XC, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & "force at end of RC section")
+                                .Add_SimpleEqual("P", "CAP.COMP.STR.DES(HEL)", Math.Round(RES.PallSTR(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " helical only capacity")
                             End With
                             Dim strCheck_Hel = XC / RES.PallSTR(IP)
                             With MyXL(IP)
                                 .Add_TwoParameterFractionExtended("Stress check RAT", "STR.COMP.RC", "F", "comp.top", "", "P", "CAP.COMP.STR.DES(RC)", "", Math.Round(strCheck_Hel, 3), " structural check in compression",
-                                                             Math.Round(Math.Max(XC, 0), Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(RES.PallSTR(IP), Project3D.GeneralInfo.RoundF))
+                                                             Math.Round(Math.Max(XC, 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(RES.PallSTR(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
                             End With
 
 
@@ -207,7 +207,7 @@ Partial Module MOD_PileSettlementAnalysis
                         RES.StressCheckSTRtension(IP) = Math.Abs(Math.Min(RES.FxTension(IP), 0)) / RES.PallSTRtension(IP)
                         With MyXL(IP)
                             .Add_TwoParameterFractionExtended("Stress check RAT", "STR.TENSION", "F", "tension", "", "P", "CAP.TENSION.STR.DES", "", Math.Round(RES.StressCheckSTRtension(IP), 3), " structural check in tension",
-                                                                  Math.Round(Math.Max(Math.Abs(RES.FxTension(IP)), 0), Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(RES.PallSTRtension(IP), Project3D.GeneralInfo.RoundF))
+                                                                  Math.Round(Math.Max(Math.Abs(RES.FxTension(IP)), 0), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(RES.PallSTRtension(IP), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
                         End With
                     Else
                         RES.StressCheckSTRtension(IP) = 100 'Do 100 to make sure the pile is rejected when capacity = 0 (per Q4050)

@@ -223,7 +223,7 @@ Partial Module MOD_PileSettlementAnalysis
                     myPyPile.ImplementGeorgiadisCorrection(MyBoring.EL(1))
                 End If
 
-                myPyPile.addPileProperties(HelicalAnchors(anchorIndex),
+                myPyPile.addPileProperties(ModMain.HelicalAnchors(anchorIndex),
                                            SP(i).MyPile.MyPile,
                                            SP(i).MyPile.MyRes)
                 myPyPile.addPointLoads(MyAxLoads(i), iST)

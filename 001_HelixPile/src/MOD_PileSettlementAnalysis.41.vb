@@ -357,8 +357,8 @@ Partial Module MOD_PileSettlementAnalysis
             Dim N1 = DS.GetNumberOfStages
             ' Counts from 1 over a zero-based list. Section types 3 and 4 get their concrete
             ' parameters for the design code before any pile check uses them.
-            For i = 1 To NonHelicalSections.Count
-                If NonHelicalSections(i - 1).SectionType = 3 Or NonHelicalSections(i - 1).SectionType = 4 Then NonHelicalSections(i - 1).ParametrizationConcreteDetailedSection(DS.ConcCodeIndex)
+            For i = 1 To ModMain.NonHelicalSections.Count
+                If ModMain.NonHelicalSections(i - 1).SectionType = 3 Or ModMain.NonHelicalSections(i - 1).SectionType = 4 Then ModMain.NonHelicalSections(i - 1).ParametrizationConcreteDetailedSection(DS.ConcCodeIndex)
             Next
 
             For i = 0 To F.Piles.Count - 1
@@ -392,7 +392,7 @@ Partial Module MOD_PileSettlementAnalysis
                     PAC.CalculateStructuralCapacityWithCodesStressPoints(ist, F.Piles(i).MyPile.MyPile, DS, ModMain.HelicalAnchors, F.Piles(i).MyPile.MyRes.StressPoints(ist), helicalAnalSettinglist(ist), F.Piles(i).MyPile.MyRes, MyLoads, False, OptPassCriticalToRES)
                     ' When the check returns a zero tension capacity, the separate axial capacity
                     ' calculation is used instead.
-                    If F.Piles(i).MyPile.MyRes.PallSTRtension(ist) = 0 Then PAC.SetAxialStructuralCapacity(DS, F.Piles(i).MyPile.MyPile, helicalAnalSettinglist(ist), ist, HelicalAnchors, F.Piles(i).MyPile.MyRes.MyXML(ist), F.Piles(i).MyPile.MyRes)
+                    If F.Piles(i).MyPile.MyRes.PallSTRtension(ist) = 0 Then PAC.SetAxialStructuralCapacity(DS, F.Piles(i).MyPile.MyPile, helicalAnalSettinglist(ist), ist, ModMain.HelicalAnchors, F.Piles(i).MyPile.MyRes.MyXML(ist), F.Piles(i).MyPile.MyRes)
                     F.Piles(i).MyPile.MyRes.DetermineCriticalStructuralCheck(ist)
                 Next
                 ' Runs only after every stage has been checked, because the ratios and critical

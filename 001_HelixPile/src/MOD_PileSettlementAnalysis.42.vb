@@ -213,7 +213,7 @@ myerror:
                     ' stage, not at the pile head X.
                     Dim myPS As Point = P2.PileSurfaceIntersect(ist, DS)
                     myXif = myPS.X
-                    Dim myB As Boring = DS.BoringAtX(myXif, ist, Soils)
+                    Dim myB As BoringHelpers.Boring = DS.BoringAtX(myXif, ist, Soils)
                     For jLayer = 1 To myB.Nlayers()
                         Dim Linlayer As Double = 0
                         Dim Lind As Double = P2.Lfree + P2.Lfix
@@ -247,24 +247,24 @@ myerror:
                         If ELtop >= P2.Z - Lind And ELbottom < P2.Z - Lind Then Esbearing = Soils(myB.MyLayers(jLayer).LayerIndx).E
                     Next
                     Dim ConvEPositive As Double
-                    If (GeneralInfo.UnitSystem = Units.SI Or GeneralInfo.UnitSystem = Units.SItm Or GeneralInfo.UnitSystem = Units.SIcm) Then
-                        ConvEPositive = 1 / GeneralInfo.ConvDX ^ 2 'convert from Kg/cm2  to Kn/cm2
+                    If (MOD_3D_Project.GeneralInfo.UnitSystem = Units.SI Or MOD_3D_Project.GeneralInfo.UnitSystem = Units.SItm Or MOD_3D_Project.GeneralInfo.UnitSystem = Units.SIcm) Then
+                        ConvEPositive = 1 / MOD_3D_Project.GeneralInfo.ConvDX ^ 2 'convert from Kg/cm2  to Kn/cm2
                     Else
-                        ConvEPositive = GeneralInfo.ConvE 'convert from Kg/cm2  to Kn/cm2
+                        ConvEPositive = MOD_3D_Project.GeneralInfo.ConvE 'convert from Kg/cm2  to Kn/cm2
                     End If
                     Dim Ep As Double
                     ' Ep is the pile-to-soil stiffness ratio. Non-helical piles take the external
                     ' material of their first segment, always from entry 0 of the material table.
                     If P2.IsHelical Then
-                        Ep = ConvEPositive * Steel(0).E / EsAvegare
+                        Ep = ConvEPositive * ModMain.Steel(0).E / EsAvegare
                     Else
                         Dim ptyp = ModMain.NonHelicalSections(P2.Li(0).NonHelicalIndex).getExternalMaterial
                         If ptyp = GenericSectionElement.Materials.Steel Then
-                            Ep = ConvEPositive * Steel(0).E / EsAvegare
+                            Ep = ConvEPositive * ModMain.Steel(0).E / EsAvegare
                         ElseIf ptyp = GenericSectionElement.Materials.Concrete Then
-                            Ep = ConvEPositive * Concrete(0).E / EsAvegare
+                            Ep = ConvEPositive * ModMain.Concrete(0).E / EsAvegare
                         ElseIf ptyp = GenericSectionElement.Materials.Timber Then
-                            Ep = ConvEPositive * Timber(0).E / EsAvegare
+                            Ep = ConvEPositive * ModMain.Timber(0).E / EsAvegare
                         End If
                     End If
 

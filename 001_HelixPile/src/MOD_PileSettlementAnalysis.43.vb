@@ -20,9 +20,9 @@ Partial Module MOD_PileSettlementAnalysis
             Dim k As Integer
 
             k = -1
-            For Each footingPile As FootingPile In FT.Piles
+            For Each footingPile As MOD_Footings.FootingPile In FT.Piles
                 pileXsect = footingPile.MyPile.MyPile
-                Dim dd As Double = pileXsect.GetDiameterBasic(0, Project3D.GeneralInfo) * 2.95
+                Dim dd As Double = pileXsect.GetDiameterBasic(0, MOD_3D_Project.Project3D.GeneralInfo) * 2.95
                 isOutside.Add(FT.PointIsWithinOffset(footingPile.MyPile.X, footingPile.MyPile.Y, dd))
                 ' k is incremented before ClosestPileDistance is called, so k is the index of this
                 ' pile in FT.Piles. It starts at -1 for that reason.
@@ -35,15 +35,15 @@ Partial Module MOD_PileSettlementAnalysis
 
                 If isOutside(k) Then
                     Dim sp As New Soil
-                    Dim ft1 As FootingPile = FT.Piles(k)
+                    Dim ft1 As MOD_Footings.FootingPile = FT.Piles(k)
                     Dim elev As Double = ft1.GetPileTipElevation
 
-                    sp = SoilAt_XYZ(MyN, ft1.MyPile.X, elev, DS, P3.Borings(DS.BoringIndex), MySoils, myCode, True, DS.UseCustomLineMode, False, False, P3)
+                    sp = ModMain.SoilAt_XYZ(MyN, ft1.MyPile.X, elev, DS, P3.Borings(DS.BoringIndex), MySoils, myCode, True, DS.UseCustomLineMode, False, False, P3)
                     ' The fixed length is half the spacing divided by Tan(45 degrees minus FR/2),
                     ' with FR in radians. For example, an offset of 2.0 and FR of 30 degrees give
                     ' 1.0 / Tan(30 degrees) = 1.73.
                     Dim Lfree1 As Double = pileOffset(k) * 0.5 / Tan(PI / 4 - sp.FR / 2)
-                    If ft1.MyPile.MyPile.IsHelical Then Lfree1 = Max(Lfree1, HelicalAnchors(ft1.MyPile.MyPile.Index).Return_MinFixedLength)
+                    If ft1.MyPile.MyPile.IsHelical Then Lfree1 = Max(Lfree1, ModMain.HelicalAnchors(ft1.MyPile.MyPile.Index).Return_MinFixedLength)
                     Dim pileLength As Double = ft1.MyPile.MyPile.GetLength
                     ' The cap to the pile length is applied after the helical minimum, so it wins
                     ' over that minimum. Lfix plus Lfree always equals the pile length.
@@ -54,7 +54,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' piles keep their existing value.
                     PaxlSide(k).Pred(MyN) = 1
                 Else
-                    Dim ft1 As FootingPile = FT.Piles(k)
+                    Dim ft1 As MOD_Footings.FootingPile = FT.Piles(k)
                     Dim pileLength As Double = ft1.MyPile.MyPile.GetLength
                     Dim minPileLength As Double
                     minPileLength = Min(minPileLength, pileLength)
@@ -116,10 +116,10 @@ Partial Module MOD_PileSettlementAnalysis
                     If HP.Li(HRES.StressPoints(MyN).Lid(i - 1)).IsTampered Then
                         ' For sections flagged IsTampered, the ratio of the diameter at
                         ' percentageL to the base getD is passed on to Kaxial_NH.
-                        Dim dratio As Single = NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i - 1)).getD(HRES.StressPoints(MyN).percentageL(i - 1), HP.Li(HRES.StressPoints(MyN).Lid(i - 1)).PreviousSection, True) / NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i - 1)).getD
-                        Ksprings(counter) = Kaxial_NH(NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i - 1)), Shp, MyI, vectCap, True, dratio)
+                        Dim dratio As Single = ModMain.NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i - 1)).getD(HRES.StressPoints(MyN).percentageL(i - 1), HP.Li(HRES.StressPoints(MyN).Lid(i - 1)).PreviousSection, True) / ModMain.NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i - 1)).getD
+                        Ksprings(counter) = Kaxial_NH(ModMain.NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i - 1)), Shp, MyI, vectCap, True, dratio)
                     Else
-                        Ksprings(counter) = Kaxial_NH(NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i - 1)), Shp, MyI, vectCap, False)
+                        Ksprings(counter) = Kaxial_NH(ModMain.NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i - 1)), Shp, MyI, vectCap, False)
                     End If
 
                 End If
@@ -141,7 +141,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If F.IsActive(i) Then
                     Dim WaveAxialAngleRAD As Double = 0
                     'determine flow direction RAD
-                    F.FlowDirectionCalcRAD(i) = WaveAnalysisSettings.GetFlowDirection(DS.Stages(i))
+                    F.FlowDirectionCalcRAD(i) = MOD_WavePressures.WaveAnalysisSettings.GetFlowDirection(DS.Stages(i))
 
                     If DS.Stages(i).WaveSettings.DesignMethod > 0 Then
 
@@ -296,7 +296,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             For i As Integer = 0 To DS.GetNumberOfStages
                 ' Only active stages are checked. The stage index is passed as MyN.
-                If SP.IsActive(i) Then SetStoneColumnChecks(RES.StressPoints(i), Project3D, DS.Stages(i), i, RES)
+                If SP.IsActive(i) Then SetStoneColumnChecks(RES.StressPoints(i), MOD_3D_Project.Project3D, DS.Stages(i), i, RES)
             Next
 
         End Sub
@@ -304,12 +304,12 @@ Partial Module MOD_PileSettlementAnalysis
                                                     ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As MyXML_Result,
                                                     ByRef HP As Helical_Pile, ByRef SPT As DCP_Record)
 
-            Dim surfaceElev As Double = Y_Surface(MyN, HP.X, DS.Stages(MyN))
+            Dim surfaceElev As Double = ModMain.Y_Surface(MyN, HP.X, DS.Stages(MyN))
 
             MyXL.Add_SimpleText("TRM methods used for shaft resistance in conjunction with DCP test record")
             MyXL.Add_SimpleText("These will override previous calculations where an DCP N10 value can be obtained.")
 
-            DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
+            ModMain.DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
 
 
             Dim UpToI As Integer = STRP.tf_shaft.GetUpperBound(0)
@@ -400,7 +400,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
             Dim CUConsistUnits As Double = c   'respect to Newton- meter - degree C
-            If MyI.UnitSystem <> 2 Then CUConsistUnits = CUConsistUnits * DetermineUnitConvertorCohesion(MyI.UnitSystem, 2)
+            If MyI.UnitSystem <> 2 Then CUConsistUnits = CUConsistUnits * ModMain.DetermineUnitConvertorCohesion(MyI.UnitSystem, 2)
 
             Dim out_alpha As Double
             If CUConsistUnits <= 0 Then 'actually clay has no support
@@ -498,15 +498,15 @@ Partial Module MOD_PileSettlementAnalysis
             'only check here for steel BM or concrete materials
             Dim NHindx As Integer = HP.Li(HP.Li.Count - 1).NonHelicalIndex
             ' Uses the last entry of HP.Li, the bottom section, so HP.Li must not be empty.
-            Dim tip_Ac_and_As As Double = NonHelicalSections(NHindx).getAbearing(HP.PileTipIsPlugged) * MOD_3D_Project.GeneralInfo.ConvDX ^ 2
-            Dim tip_As_pos As Double = NonHelicalSections(NHindx).getAbearingSoil(True) * MOD_3D_Project.GeneralInfo.ConvDX ^ 2
+            Dim tip_Ac_and_As As Double = ModMain.NonHelicalSections(NHindx).getAbearing(HP.PileTipIsPlugged) * MOD_3D_Project.GeneralInfo.ConvDX ^ 2
+            Dim tip_As_pos As Double = ModMain.NonHelicalSections(NHindx).getAbearingSoil(True) * MOD_3D_Project.GeneralInfo.ConvDX ^ 2
 
             ' A bottom section with no soil bearing area cannot be plugged. Otherwise the concrete
             ' section type and, for type 9, the first steel member decide.
             If tip_As_pos <= 0 Then
                 Return False
             Else
-                Dim MyCS As ConcreteSection = NonHelicalSections(NHindx).GetConcreteSection
+                Dim MyCS As ConcreteSection = ModMain.NonHelicalSections(NHindx).GetConcreteSection
                 If MyCS.Type = 9 Then
                     ' A type 9 section with no steel members returns False.
                     If MyCS.SteelBMS.Count = 0 Then Return False

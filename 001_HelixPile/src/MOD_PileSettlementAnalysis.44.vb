@@ -12,13 +12,13 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub AdjustTipResistanceForDrivenOpenPilesAuto(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring, ByVal nF As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyXL As MyXML_Result, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptionLimitSVEtoTopOfPile As Boolean)
             ' The last Li entry gives the tip section.
             Dim [iN] As Integer = HP.Li(HP.Li.Count - 1).NonHelicalIndex
-            Dim dAreaTipFullLoop As Double = NonHelicalSections([iN]).getAbearing(HP.PileTipIsPlugged) * (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
-            Dim dAreaTipSoilLoop As Double = NonHelicalSections([iN]).getAbearingSoil(True) * (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
+            Dim dAreaTipFullLoop As Double = ModMain.NonHelicalSections([iN]).getAbearing(HP.PileTipIsPlugged) * (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
+            Dim dAreaTipSoilLoop As Double = ModMain.NonHelicalSections([iN]).getAbearingSoil(True) * (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
             ' With no soil bearing area there is no plug to account for, so the capacities are
             ' left as they are.
             If dAreaTipSoilLoop <= 0.0 Then Exit Sub
 
-            Dim SX As ConcreteSection = NonHelicalSections([iN]).GetConcreteSection
+            Dim SX As ConcreteSection = ModMain.NonHelicalSections([iN]).GetConcreteSection
 
             Dim Htot As Double = 0.0
             Dim iProf As Integer = 1
@@ -155,7 +155,7 @@ Partial Module MOD_PileSettlementAnalysis
         Function CalculatePlugInnerResistance(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring, ByVal nF As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyXL As MyXML_Result, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptionLimitSVEtoTopOfPile As Boolean)
 
             Dim iPLUG As Integer = 0
-            Dim SCr As StressPoint = SetInnerPlugStressPoints(MyN, DS.Stages(MyN), STRP, HP, iPLUG)
+            Dim SCr As MOD_HelicalPileResults.StressPoint = SetInnerPlugStressPoints(MyN, DS.Stages(MyN), STRP, HP, iPLUG)
             If SCr.Z Is Nothing Then Return -1
             Dim myResults As New MyXML_Result
             CalculateStressPointDesignShearNH(P3, MyN, MyB, nF, MySoils, tempUserCode, DS, UseSoilBonds, UseCustomLineMode, UseSlopeCodeB, tempECHO, SCr, myResults, HP, HA, HRES, OptionLimitSVEtoTopOfPile, True, True)

@@ -75,20 +75,20 @@ Partial Module MOD_PileSettlementAnalysis
             ' RES.MyXML instead.
             ReDim MYRES(SP.IsActive.GetUpperBound(0))
             ' minimum depth must be at the plate zone
-            If HelicalAnchors(SP.Index).UseDifferentPlates Then
+            If ModMain.HelicalAnchors(SP.Index).UseDifferentPlates Then
                 ' The first plate's S is skipped, so only spacings from the second plate on
                 ' add to the plate-zone length.
-                For i = 0 To HelicalAnchors(SP.Index).MyPlates.Count - 1
-                    If i > 0 Then zhMAX += HelicalAnchors(SP.Index).MyPlates(i).S
+                For i = 0 To ModMain.HelicalAnchors(SP.Index).MyPlates.Count - 1
+                    If i > 0 Then zhMAX += ModMain.HelicalAnchors(SP.Index).MyPlates(i).S
                 Next
             Else
                 ' Equal plates: spacing times (Nhelix - 1). For example, S 0.9 with 3 helices
                 ' gives 1.8 before the offset.
-                zhMAX = HelicalAnchors(SP.Index).MyPlates(0).S * (HelicalAnchors(SP.Index).Nhelix - 1)
+                zhMAX = ModMain.HelicalAnchors(SP.Index).MyPlates(0).S * (ModMain.HelicalAnchors(SP.Index).Nhelix - 1)
             End If
-            zhMAX += HelicalAnchors(SP.Index).InitialOffset
+            zhMAX += ModMain.HelicalAnchors(SP.Index).InitialOffset
             ' An external pipe or RC lengthens the minimum depth by Lexternal.
-            If HelicalAnchors(SP.Index).HasExternalPipe Or HelicalAnchors(SP.Index).HasExternalRC Then
+            If ModMain.HelicalAnchors(SP.Index).HasExternalPipe Or ModMain.HelicalAnchors(SP.Index).HasExternalRC Then
                 zhMAX += SP.Lexternal
             End If
             xSTEP = Math.Max(xSTEP, zhMAX)
@@ -103,7 +103,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' be set before the call.
                     SP.Lfix = S
                     'helices again
-                    CalculateCapacitiesBase(P3, DS1, HelicalAnchors, P3.Borings(DS1.BoringIndex), tempSoils, MYRES, SP, RES, imx, HA, OptionLimitSVEtoTopOfPile, OptIncludeExternalRC, Nothing, Nothing)
+                    CalculateCapacitiesBase(P3, DS1, ModMain.HelicalAnchors, P3.Borings(DS1.BoringIndex), tempSoils, MYRES, SP, RES, imx, HA, OptionLimitSVEtoTopOfPile, OptIncludeExternalRC, Nothing, Nothing)
                     '-------------
                     i += 1
                     ReDim Preserve RES.FdepthCOMP(i), RES.FdepthCOMP_ULT(i), RES.FdepthTEN(i), RES.FdepthTEN_ULT(i), RES.Zdepth(i)
@@ -131,7 +131,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If RES.Zdepth(imxZ) < xSTEP Then
                     '
                     SP.Lfix = lfixORG
-                    CalculateCapacitiesBase(P3, DS1, HelicalAnchors, P3.Borings(DS1.BoringIndex), tempSoils, MYRES, SP, RES, imx, HA, OptionLimitSVEtoTopOfPile, OptIncludeExternalRC, Nothing, Nothing)
+                    CalculateCapacitiesBase(P3, DS1, ModMain.HelicalAnchors, P3.Borings(DS1.BoringIndex), tempSoils, MYRES, SP, RES, imx, HA, OptionLimitSVEtoTopOfPile, OptIncludeExternalRC, Nothing, Nothing)
                     '-------------
                     i += 1
                     ReDim Preserve RES.FdepthCOMP(i), RES.FdepthCOMP_ULT(i), RES.FdepthTEN(i), RES.FdepthTEN_ULT(i), RES.Zdepth(i)
@@ -154,7 +154,7 @@ Partial Module MOD_PileSettlementAnalysis
                 For S = zhMAX To xSTEP Step DSTEP
                     SP.Lfix = S
                     'helices again
-                    CalculateCapacitiesBase(P3, DS1, HelicalAnchors, P3.Borings(DS1.BoringIndex), tempSoils, MYRES, SP, RES, imx, HA, OptionLimitSVEtoTopOfPile, OptIncludeExternalRC, Nothing, Nothing)
+                    CalculateCapacitiesBase(P3, DS1, ModMain.HelicalAnchors, P3.Borings(DS1.BoringIndex), tempSoils, MYRES, SP, RES, imx, HA, OptionLimitSVEtoTopOfPile, OptIncludeExternalRC, Nothing, Nothing)
                     '-------------
                     i += 1
                     ReDim Preserve RES.FdepthCOMP(i), RES.FdepthCOMP_ULT(i), RES.FdepthTEN(i), RES.FdepthTEN_ULT(i), RES.Zdepth(i)
@@ -168,7 +168,7 @@ Partial Module MOD_PileSettlementAnalysis
                 imxZ = RES.Zdepth.GetUpperBound(0)
                 If RES.Zdepth(imxZ) < xSTEP Then
                     SP.Lfix = lfixORG
-                    CalculateCapacitiesBase(P3, DS1, HelicalAnchors, P3.Borings(DS1.BoringIndex), tempSoils, MYRES, SP, RES, imx, HA, OptionLimitSVEtoTopOfPile, OptIncludeExternalRC, Nothing, Nothing)
+                    CalculateCapacitiesBase(P3, DS1, ModMain.HelicalAnchors, P3.Borings(DS1.BoringIndex), tempSoils, MYRES, SP, RES, imx, HA, OptionLimitSVEtoTopOfPile, OptIncludeExternalRC, Nothing, Nothing)
                     '-------------
                     i += 1
                     ReDim Preserve RES.FdepthCOMP(i), RES.FdepthCOMP_ULT(i), RES.FdepthTEN(i), RES.FdepthTEN_ULT(i), RES.Zdepth(i)
@@ -195,7 +195,7 @@ Partial Module MOD_PileSettlementAnalysis
             For i = 0 To imxZ
                 If RES.FdepthCOMP(i) >= t_MAX And RES.FdepthTEN(i) >= t_MIN Then
                     SP.Lfix = RES.Zdepth(i) - lfreeORG
-                    CalculateCapacitiesBase(P3, DS1, HelicalAnchors, P3.Borings(DS1.BoringIndex), tempSoils, RES.MyXML, SP, RES, imx, HA, OptionLimitSVEtoTopOfPile, OptIncludeExternalRC, Nothing, Nothing)
+                    CalculateCapacitiesBase(P3, DS1, ModMain.HelicalAnchors, P3.Borings(DS1.BoringIndex), tempSoils, RES.MyXML, SP, RES, imx, HA, OptionLimitSVEtoTopOfPile, OptIncludeExternalRC, Nothing, Nothing)
                     If Array_FindMin(RES.PallGEOtension) > 0 Then
                         Exit For
                     End If
@@ -249,7 +249,7 @@ errHandler:
             Dim SP As New MOD_Helical.Helical_Pile
             SP1.CopySupport(SP1, SP, False, True)
             SP.Redim_InputDataNstages(0, True)
-            Dim imx As Integer = HelicalAnchors(SP.Index).GetNumberOfPlates - 1
+            Dim imx As Integer = ModMain.HelicalAnchors(SP.Index).GetNumberOfPlates - 1
             Dim R As New MOD_HelicalPileResults.HelicalPileResults
             ' The results are sized for one stage and for every plate of the anchor.
             R.Redim_ResultsNstages(0, True, imx)
@@ -265,15 +265,15 @@ errHandler:
             R.FdepthTEN = Nothing
             R.Zdepth = Nothing
             RES.Ztorque = Nothing
-            If HelicalAnchors(SP.Index).UseDifferentPlates Then
-                For j As Integer = 0 To HelicalAnchors(SP.Index).MyPlates.Count - 1
-                    If j > 0 Then zhMAX += HelicalAnchors(SP.Index).MyPlates(j).S
+            If ModMain.HelicalAnchors(SP.Index).UseDifferentPlates Then
+                For j As Integer = 0 To ModMain.HelicalAnchors(SP.Index).MyPlates.Count - 1
+                    If j > 0 Then zhMAX += ModMain.HelicalAnchors(SP.Index).MyPlates(j).S
                 Next
             Else
-                zhMAX = HelicalAnchors(SP.Index).MyPlates(0).S * (HelicalAnchors(SP.Index).Nhelix - 1)
+                zhMAX = ModMain.HelicalAnchors(SP.Index).MyPlates(0).S * (ModMain.HelicalAnchors(SP.Index).Nhelix - 1)
             End If
             ' Unlike the capacity sweep, no external length is added here.
-            zhMAX += HelicalAnchors(SP.Index).InitialOffset
+            zhMAX += ModMain.HelicalAnchors(SP.Index).InitialOffset
             xSTEP = Math.Max(xSTEP, zhMAX)
             Dim i As Integer = -1
             Dim S As Double
@@ -285,7 +285,7 @@ errHandler:
                 ' values R still holds.
                 Try
                     ' perform only for depth-point
-                    CalculateCapacitiesForTorque(P3, 0, DS, HelicalAnchors, P3.Borings(DS.BoringIndex), tempSoils, SP, HA, R, OptionLimitSVEtoTopOfPile)
+                    CalculateCapacitiesForTorque(P3, 0, DS, ModMain.HelicalAnchors, P3.Borings(DS.BoringIndex), tempSoils, SP, HA, R, OptionLimitSVEtoTopOfPile)
                 Catch ex As Exception
                 End Try
                 '-------------
@@ -299,7 +299,7 @@ errHandler:
                 R.FdepthTEN(i) = Array_FindMin(R.PallGEOtension)
                 Try
                     ' If the torque call fails, this entry stays 0 from the ReDim Preserve.
-                    RES.TtorqueCalc(i) = CalculateTorqueInstallation(0, HelicalAnchors(SP.Index), DS, R.StressPoints(0), SP, HA, R)
+                    RES.TtorqueCalc(i) = CalculateTorqueInstallation(0, ModMain.HelicalAnchors(SP.Index), DS, R.StressPoints(0), SP, HA, R)
                 Catch ex As Exception
                 End Try
             Next
@@ -307,7 +307,7 @@ errHandler:
             Dim imx_Z As Integer = Zt.GetUpperBound(0)
             If Zt(imx_Z) < xSTEP Then
                 SP.Lfix = lfixORG
-                CalculateCapacitiesForTorque(P3, 0, DS, HelicalAnchors, P3.Borings(DS.BoringIndex), tempSoils, SP, HA, R, OptionLimitSVEtoTopOfPile)
+                CalculateCapacitiesForTorque(P3, 0, DS, ModMain.HelicalAnchors, P3.Borings(DS.BoringIndex), tempSoils, SP, HA, R, OptionLimitSVEtoTopOfPile)
                 '-------------
                 i += 1
                 ReDim Preserve R.FdepthCOMP(i)
@@ -318,7 +318,7 @@ errHandler:
                 Zt(i) = lfixORG
                 R.FdepthCOMP(i) = Array_FindMin(R.PallGEO)
                 R.FdepthTEN(i) = Array_FindMin(R.PallGEOtension)
-                RES.TtorqueCalc(i) = CalculateTorqueInstallation(0, HelicalAnchors(SP.Index), DS, R.StressPoints(0), SP, HA, R)
+                RES.TtorqueCalc(i) = CalculateTorqueInstallation(0, ModMain.HelicalAnchors(SP.Index), DS, R.StressPoints(0), SP, HA, R)
             End If
             ' Ztorque is filled as the depth axis paired with TtorqueCalc for the lookup in
             ' the wrapper.

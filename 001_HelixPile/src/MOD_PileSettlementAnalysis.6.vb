@@ -505,11 +505,11 @@ Partial Module MOD_PileSettlementAnalysis
             ' Tan has a period of 180 degrees, so this is the slope of the pile axis itself. For a
             ' vertical axis, Math.Tan returns a very large finite value rather than infinity.
             sLine = Math.Tan((SP.Angle + 180) * Math.PI / 180)
-            Analyze = Find_Line_SurfaceIntersection(SP.X, SP.Z, sLine, INTERSECTX, INTERSECTY, s1, S2, True)
+            Analyze = ModMain.Find_Line_SurfaceIntersection(SP.X, SP.Z, sLine, INTERSECTX, INTERSECTY, s1, S2, True)
             ' The surface is searched with the True flag first, then with False, and the first hit
             ' is used.
             If Not Analyze Then
-                Analyze = Find_Line_SurfaceIntersection(SP.X, SP.Z, sLine, INTERSECTX, INTERSECTY, s1, S2, False)
+                Analyze = ModMain.Find_Line_SurfaceIntersection(SP.X, SP.Z, sLine, INTERSECTX, INTERSECTY, s1, S2, False)
             End If
             'to make the calculations simpler - round the intersection values to 8 decimals
             INTERSECTX = Math.Round(INTERSECTX, 8)

@@ -191,7 +191,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' This is a reference stress of 100 kPa, converted when UnitSystem is not 2.
             GT = 100 'kPa
             If DS.ProjectInfo.UnitSystem <> 2 Then
-                GT *= DetermineUnitConvertorStress(2, DS.ProjectInfo.UnitSystem)
+                GT *= ModMain.DetermineUnitConvertorStress(2, DS.ProjectInfo.UnitSystem)
             End If
 
             Dim D8 As Double

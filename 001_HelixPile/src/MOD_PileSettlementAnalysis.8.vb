@@ -98,7 +98,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             HRES.FXshaftCylinderGEO_ULT(MyN) = 0
-            MyXL.Add_SimpleEqual("R", "GEO.SHAFT_PL.ULT", Math.Round(HRES.FXshaftGEO_ULT(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " (Shaft resistance for plate mode)")
+            MyXL.Add_SimpleEqual("R", "GEO.SHAFT_PL.ULT", Math.Round(HRES.FXshaftGEO_ULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " (Shaft resistance for plate mode)")
 
 
             If HP.GeneralType = HelicalPileGeometryType.X_StoneColumn Then
@@ -107,33 +107,33 @@ Partial Module MOD_PileSettlementAnalysis
 
             'cylinder mode, not for regular piles
             If DebugMode Then
-                MyXL.Add_SimpleEqual("L", "CYL.1", Math.Round(PlateShaft, 3) & GeneralInfo.UnitL, " length from tip to top plate for shaft resistance in cylinder mode.")
-                MyXL.Add_SimpleEqual("R", "GEO.SHAFT_CYL.ULT", Math.Round(HRES.FXshaftCylinderGEO_ULT(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " (Shaft resistance for cylinder mode)")
+                MyXL.Add_SimpleEqual("L", "CYL.1", Math.Round(PlateShaft, 3) & MOD_3D_Project.GeneralInfo.UnitL, " length from tip to top plate for shaft resistance in cylinder mode.")
+                MyXL.Add_SimpleEqual("R", "GEO.SHAFT_CYL.ULT", Math.Round(HRES.FXshaftCylinderGEO_ULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " (Shaft resistance for cylinder mode)")
             End If
 
 
             'Cylinder mode
             HRES.FXcylinderGEO_ULT(MyN) = Nothing
             If DebugMode Then
-                MyXL.Add_SimpleEqual("R", "GEO.CYL.ULT", Math.Round(HRES.FXcylinderGEO_ULT(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " (Cylinder body ultimate geotechnical strength)")
+                MyXL.Add_SimpleEqual("R", "GEO.CYL.ULT", Math.Round(HRES.FXcylinderGEO_ULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " (Cylinder body ultimate geotechnical strength)")
 
 
             End If
             HRES.FXcylinderGEO(MyN) = Nothing
             If DebugMode Then
-                MyXL.Add_TwoParameterFractionExtended("R", "GEO.CYL.DES", "R", "GEO.CYL.ULT", "", "FS", "SHAFT.GEO", "", Math.Round(HRES.FXcylinderGEO(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF, Math.Round(HRES.FXcylinderGEO_ULT(MyN), Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(FS_Shaft, 3))
+                MyXL.Add_TwoParameterFractionExtended("R", "GEO.CYL.DES", "R", "GEO.CYL.ULT", "", "FS", "SHAFT.GEO", "", Math.Round(HRES.FXcylinderGEO(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF, Math.Round(HRES.FXcylinderGEO_ULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(FS_Shaft, 3))
             End If
             HRES.FXcylinderGEO_Tension(MyN) = HRES.FXcylinderGEO(MyN)
 
             'PLATE MODE
             HRES.FXshaftGEO(MyN) = HRES.FXshaftGEO_ULT(MyN) / FS_Shaft
-            MyXL.Add_TwoParameterFractionExtended("R", "GEO.SHAFT.DES", "R", "GEO.SHAFT.ULT", "", "FS", "SHAFT.GEO", "", Math.Round(HRES.FXshaftGEO(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF, Math.Round(HRES.FXshaftGEO_ULT(MyN), Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(FS_Shaft, 3))
+            MyXL.Add_TwoParameterFractionExtended("R", "GEO.SHAFT.DES", "R", "GEO.SHAFT.ULT", "", "FS", "SHAFT.GEO", "", Math.Round(HRES.FXshaftGEO(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF, Math.Round(HRES.FXshaftGEO_ULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(FS_Shaft, 3))
 
 
             'cylinder mode
             HRES.FXshaftCylinderGEO(MyN) = HRES.FXshaftCylinderGEO_ULT(MyN) / FS_Shaft
             If DebugMode Then
-                MyXL.Add_TwoParameterFractionExtended("R", "GEO.SHAFT_CYL.DES", "R", "GEO.SHAFT_CYL.ULT", "", "FS", "SHAFT.GEO", "", Math.Round(HRES.FXshaftCylinderGEO(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF, Math.Round(HRES.FXshaftCylinderGEO_ULT(MyN), Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(FS_Shaft, 3))
+                MyXL.Add_TwoParameterFractionExtended("R", "GEO.SHAFT_CYL.DES", "R", "GEO.SHAFT_CYL.ULT", "", "FS", "SHAFT.GEO", "", Math.Round(HRES.FXshaftCylinderGEO(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF, Math.Round(HRES.FXshaftCylinderGEO_ULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), 1, 1, Math.Round(FS_Shaft, 3))
             End If
 
             ' Tension shaft capacity starts equal to compression; under AASHTO definitions it is
@@ -155,7 +155,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             HRES.FXindividualPlate(MyN) = R_tip_uplift + HRES.FXshaftGEO(MyN) + HRES.MyTipPlate.CAPGEO(MyN) 'adds tip bearing capacities
             MyXL.Add_SimpleText("Geotechnical Design capacity for compression:")
-            MyXL.Add_TwoParameterAdd("R", "SHAFT.DES", "R", "GEO.SHAFT.DES", "Q", "GEO.TIP.DES", Math.Round(HRES.FXindividualPlate(MyN), Project3D.GeneralInfo.RoundF), GeneralInfo.UnitF, Math.Round(HRES.FXshaftGEO(MyN), Project3D.GeneralInfo.RoundF), Math.Round(HRES.MyTipPlate.CAPGEO(MyN), Project3D.GeneralInfo.RoundF))
+            MyXL.Add_TwoParameterAdd("R", "SHAFT.DES", "R", "GEO.SHAFT.DES", "Q", "GEO.TIP.DES", Math.Round(HRES.FXindividualPlate(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.GeneralInfo.UnitF, Math.Round(HRES.FXshaftGEO(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), Math.Round(HRES.MyTipPlate.CAPGEO(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
 
 
             '===========================================================
@@ -165,7 +165,7 @@ Partial Module MOD_PileSettlementAnalysis
             HRES.FXindividualPlate_ULT(MyN) = IndividualFailure_Plate_ULT + HRES.FXshaftGEO_ULT(MyN) + HRES.MyTipPlate.CAPGEOULT(MyN)
             MyXL.Add_SimpleText("Calculate ultimate geotechnical capacity in compression:")
             MyXL.Add_SimpleText("Ultimate capacity for individual failure mode in compression:")
-            MyXL.Add_TwoParameterAdd("R", "SHAFT.ULT", "R", "GEO.SHAFT.ULT", "Q", "GEO.TIP.ULT", Math.Round(HRES.FXindividualPlate_ULT(MyN), Project3D.GeneralInfo.RoundF), GeneralInfo.UnitF, Math.Round(HRES.FXshaftGEO_ULT(MyN), Project3D.GeneralInfo.RoundF), Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN), Project3D.GeneralInfo.RoundF))
+            MyXL.Add_TwoParameterAdd("R", "SHAFT.ULT", "R", "GEO.SHAFT.ULT", "Q", "GEO.TIP.ULT", Math.Round(HRES.FXindividualPlate_ULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.GeneralInfo.UnitF, Math.Round(HRES.FXshaftGEO_ULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), Math.Round(HRES.MyTipPlate.CAPGEOULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
 
             '=====================================================
             '================================ Calculate tension resistance
@@ -175,10 +175,10 @@ Partial Module MOD_PileSettlementAnalysis
             'calculate tension resistance
             MyXL.Add_SimpleText("Calculate design capacity:")
             HRES.FXindividualPlateTension(MyN) = R_tip_uplift + HRES.FXshaftTensionGEO(MyN) 'adds tip bearing capacities
-            MyXL.Add_SimpleEqual("R", "SHAFT.DES.TENSION", Math.Round(HRES.FXindividualPlateTension(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+            MyXL.Add_SimpleEqual("R", "SHAFT.DES.TENSION", Math.Round(HRES.FXindividualPlateTension(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             MyXL.Add_SimpleText("Calculate ultimate capacity:")
             HRES.FXindividualPlateTension_ULT(MyN) = IndividualFailure_Plate_ULT + HRES.FXshaftGEO_ULT(MyN)
-            MyXL.Add_SimpleEqual("R", "SHAFT.ULT.TENSION", Math.Round(HRES.FXindividualPlateTension_ULT(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+            MyXL.Add_SimpleEqual("R", "SHAFT.ULT.TENSION", Math.Round(HRES.FXindividualPlateTension_ULT(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             MyXL.Add_SimpleText("Note: Cylinder failure mode not calculated for regular pile types (applies to helical piles)")
 
 
@@ -235,23 +235,23 @@ Partial Module MOD_PileSettlementAnalysis
 
             If DebugMode Then
                 MyXL.Add_SimpleText("The critical design geotechnical capacity in compression is:")
-                MyXL.Add_SimpleEqual("R", "GEO.DES.COMP", Math.Round(HRES.PallGEO(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("R", "GEO.DES.COMP", Math.Round(HRES.PallGEO(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 MyXL.Add_SimpleText("The critical ultimate geotechnical capacity in compression is: ")
-                MyXL.Add_SimpleEqual("R", "GEO.ULT.COMP", Math.Round(HRES.PultGEO(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("R", "GEO.ULT.COMP", Math.Round(HRES.PultGEO(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 MyXL.Add_SimpleText("The critical design geotechnical capacity in tension is determined from:")
-                MyXL.Add_SimpleEqual("R", "GEO.DES.TENSION", Math.Round(HRES.PallGEOtension(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("R", "GEO.DES.TENSION", Math.Round(HRES.PallGEOtension(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 MyXL.Add_SimpleText("The critical ultimate geotechnical capacity in tension is:")
-                MyXL.Add_SimpleEqual("R", "GEO.ULT.TENSION", Math.Round(HRES.PultGEOtension(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("R", "GEO.ULT.TENSION", Math.Round(HRES.PultGEOtension(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             Else
                 MyXL.Add_SimpleText("The critical design geotechnical capacity in compression is:")
-                MyXL.Add_SimpleEqual("R", "GEO.DES.COMP", Math.Round(HRES.PallGEO(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("R", "GEO.DES.COMP", Math.Round(HRES.PallGEO(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 MyXL.Add_SimpleText("The ultimate design geotechnical capacity in compression is:")
-                MyXL.Add_SimpleEqual("R", "GEO.ULT.COMP", Math.Round(HRES.PultGEO(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("R", "GEO.ULT.COMP", Math.Round(HRES.PultGEO(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
 
                 MyXL.Add_SimpleText("The critical design geotechnical capacity in tension is:")
-                MyXL.Add_SimpleEqual("R", "GEO.DES.TENSION", Math.Round(HRES.PallGEOtension(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("R", "GEO.DES.TENSION", Math.Round(HRES.PallGEOtension(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 MyXL.Add_SimpleText("The ultimate design geotechnical capacity in tension is:")
-                MyXL.Add_SimpleEqual("R", "GEO.ULT.TENSION", Math.Round(HRES.PultGEOtension(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("R", "GEO.ULT.TENSION", Math.Round(HRES.PultGEOtension(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
             End If
 
             ' FS_GEO is the ratio of ultimate to design capacity, e.g. 300 / 150 = 2.0. A zero or
@@ -291,9 +291,9 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Ultimate tension gets the full weight, while design tension gets the weight
                 ' divided by Fsweight, e.g. weight 10 with Fsweight 2 adds 5.
                 HRES.PultGEOtension(MyN) += HP.PileWeight
-                MyXL.Add_TwoParameterAdd("R", "GEO.ULT.TENSION.W", "R", "GEO.ULT.TENSION", "PILE", "WEIGHT", Math.Round(HRES.PultGEOtension(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_TwoParameterAdd("R", "GEO.ULT.TENSION.W", "R", "GEO.ULT.TENSION", "PILE", "WEIGHT", Math.Round(HRES.PultGEOtension(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 HRES.PallGEOtension(MyN) += HP.PileWeight / Fsweight
-                MyXL.Add_TwoParameterAdd("R", "GEO.ALL.TENSION.W", "R", "GEO.ULT.TENSION", Math.Round(1 / Fsweight, 3) & " x PILE", "WEIGHT", Math.Round(HRES.PallGEOtension(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_TwoParameterAdd("R", "GEO.ALL.TENSION.W", "R", "GEO.ULT.TENSION", Math.Round(1 / Fsweight, 3) & " x PILE", "WEIGHT", Math.Round(HRES.PallGEOtension(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
 
             End If
 

@@ -95,7 +95,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' types 0 and 2.
             SetStressPointDesignShearNH _
             (MyN, STRP, UseSoilBonds, DS, HA, tempECHO,
-             HelicalAnchors(HP.Index), MyXL, HP)
+             ModMain.HelicalAnchors(HP.Index), MyXL, HP)
 
             ' The Texas cone methods run after the base design shear and only when the SPT record
             ' is flagged as a Texas cone.
@@ -105,17 +105,17 @@ Partial Module MOD_PileSettlementAnalysis
                         Select Case HA.TXdotMethod
                             Case 0
                                 SetStressPointDesignShearTexasCone(MyN, STRP, DS, HA, tempECHO,
-                                                                   HelicalAnchors(HP.Index), MyXL, HP,
+                                                                   ModMain.HelicalAnchors(HP.Index), MyXL, HP,
                                                                    P3.SPT_Records(DS.SPTindex))
                             Case 1
                                 SetStressPointDesignShearTexasConeSalman(MyN, STRP, DS,
                                                                          HA, tempECHO,
-                                                                         HelicalAnchors(HP.Index), MyXL, HP,
+                                                                         ModMain.HelicalAnchors(HP.Index), MyXL, HP,
                                                                          P3.SPT_Records(DS.SPTindex))
                             Case 2
                                 SetStressPointDesignShearTexasConeSalman2024(MyN, STRP, DS,
                                                                          HA, tempECHO,
-                                                                         HelicalAnchors(HP.Index), MyXL, HP,
+                                                                         ModMain.HelicalAnchors(HP.Index), MyXL, HP,
                                                                          P3.SPT_Records(DS.SPTindex))
                         End Select
                     End If
@@ -130,7 +130,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Select Case HA.DCP_Method
                             Case 1
                                 SetStressPointDesignShearTRM_DIP(MyN, STRP, DS, HA, tempECHO,
-                                                             HelicalAnchors(HP.Index), MyXL, HP,
+                                                             ModMain.HelicalAnchors(HP.Index), MyXL, HP,
                                                              P3.DCP_Records(DS.DCP_Index))
                         End Select
                     End If

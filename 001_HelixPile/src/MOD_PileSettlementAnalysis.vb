@@ -76,7 +76,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
             If SP.IsHelical = True Then
                 MOD_ScratchWriter.MyScratch.WriteMSG("2. Analyze structural capacity for helical pile")
-                CalculateStructuralCapAllStages(SP, DS, HelicalAnchors, RES, MyAxLoads, HA)
+                CalculateStructuralCapAllStages(SP, DS, ModMain.HelicalAnchors, RES, MyAxLoads, HA)
             End If
             MOD_ScratchWriter.MyScratch.WriteMSG("3. Calculate axial ratios and pass loads.")
             CalculateRatiosAndPassLoads(MyAxLoads, RES.MyXML, DS, False, SP, RES, HA, MyTrapLoads)
@@ -217,8 +217,8 @@ Partial Module MOD_PileSettlementAnalysis
             Dim nPlates As Integer = -1
             Dim nStages As Integer = DS.GetNumberOfStages()
             If SP.IsHelical = True Then
-                nPlates = HelicalAnchors(SP.Index).MyPlates.GetUpperBound(0)
-                If HelicalAnchors(SP.Index).HasExternalPipe = True Then nPlates += 1
+                nPlates = ModMain.HelicalAnchors(SP.Index).MyPlates.GetUpperBound(0)
+                If ModMain.HelicalAnchors(SP.Index).HasExternalPipe = True Then nPlates += 1
             End If
             RES.Redim_ResultsNstages(nStages, False, nPlates)
 
@@ -237,7 +237,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub ExamineNonHelicalMaterialIndexes()
             ' An exception from one section is caught, so the rest of the sections are still
             ' checked.
-            For Each CITEM In NonHelicalSections
+            For Each CITEM In ModMain.NonHelicalSections
                 Try
                     CITEM.CheckMaterialIndexes()
                 Catch ex As Exception
@@ -272,8 +272,8 @@ Partial Module MOD_PileSettlementAnalysis
             'initialize results
             Dim nPlates As Integer = -1
             If SP.IsHelical = True Then
-                nPlates = HelicalAnchors(SP.Index).MyPlates.GetUpperBound(0)
-                If HelicalAnchors(SP.Index).HasExternalPipe = True Then nPlates += 1
+                nPlates = ModMain.HelicalAnchors(SP.Index).MyPlates.GetUpperBound(0)
+                If ModMain.HelicalAnchors(SP.Index).HasExternalPipe = True Then nPlates += 1
             End If
             RES.Redim_ResultsNstages(nStages, False, nPlates)
 
@@ -298,7 +298,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
             If SP.IsHelical = True Then
                 MOD_ScratchWriter.MyScratch.WriteMSG("2. Analyze structural capacity for helical pile")
-                CalculateStructuralCapAllStages(SP, DS, HelicalAnchors, RES, MyAxLoads, HA)
+                CalculateStructuralCapAllStages(SP, DS, ModMain.HelicalAnchors, RES, MyAxLoads, HA)
             End If
 
 
@@ -366,7 +366,7 @@ Partial Module MOD_PileSettlementAnalysis
             RES.SetCombinedStressPointResults()
             Dim i As Integer
             For i = 0 To nStages
-                CalculateStructuralCapacityWithCodesStressPoints(i, SP, DS, HelicalAnchors, RES.StressPoints(i), HA(i), RES, MyAxLoads, True, True)
+                CalculateStructuralCapacityWithCodesStressPoints(i, SP, DS, ModMain.HelicalAnchors, RES.StressPoints(i), HA(i), RES, MyAxLoads, True, True)
             Next
             If EnableLateralPileAnalysis = True Then
                 For i = 0 To nStages
@@ -417,7 +417,7 @@ Partial Module MOD_PileSettlementAnalysis
             RES.FdepthTEN = Nothing
             RES.FdepthTEN_ULT = Nothing
             RES.Zdepth = Nothing
-            CalculateCapacitiesBase(P3, DS, HelicalAnchors, MyB, tempSoils, MyXL, SP, RES, nStages, HA, OptionLimitSVEtopOfPile, OptIncludeExternalRC, PRED_AXIAL, PRED_SIDE)
+            CalculateCapacitiesBase(P3, DS, ModMain.HelicalAnchors, MyB, tempSoils, MyXL, SP, RES, nStages, HA, OptionLimitSVEtopOfPile, OptIncludeExternalRC, PRED_AXIAL, PRED_SIDE)
         End Sub
 
     End Class

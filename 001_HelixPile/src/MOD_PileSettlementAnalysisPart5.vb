@@ -37,7 +37,7 @@ Partial Module MOD_PileSettlementAnalysis
                 MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & PileSTRCodes(HA.PileSTRcode).Decribe)
 
                 RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH(SP, MyN, myT, PileSTRCodes(HA.PileSTRcode), DS.ProjectInfo, MyXL, False, RES, HA)
-                MyXL.Add_SimpleEqual("P", "DES.CAP.STR.1", CStr(Math.Round(RES.PallSTR(MyN), Project3D.GeneralInfo.RoundF)), DS.ProjectInfo.UnitF)
+                MyXL.Add_SimpleEqual("P", "DES.CAP.STR.1", CStr(Math.Round(RES.PallSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)), DS.ProjectInfo.UnitF)
                 RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH(SP, MyN, -1, PileSTRCodes(HA.PileSTRcode), DS.ProjectInfo, MyXL, False, RES, HA)
             Else
                 ' STRcodeMethod = 0
@@ -91,8 +91,8 @@ Partial Module MOD_PileSettlementAnalysis
 
             MyXL.Add_SimpleEqual(GREEK_ALPHA, "DES.STR", CStr(Math.Round(myVal, 3)), " design stress factor for structural section.")
 
-            MyXL.Add_SimpleEqual("Q", "y.Shaft", CStr(Math.Round(HP(SP.Index).Qshaft, Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF & ", shaft yield strength (without buckling)")
-            MyXL.Add_SimpleEqual("Q", "ULT.Shaft", CStr(Math.Round(HP(SP.Index).QuT, Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF & ", shaft ultimate strength (without buckling)")
+            MyXL.Add_SimpleEqual("Q", "y.Shaft", CStr(Math.Round(HP(SP.Index).Qshaft, MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF & ", shaft yield strength (without buckling)")
+            MyXL.Add_SimpleEqual("Q", "ULT.Shaft", CStr(Math.Round(HP(SP.Index).QuT, MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF & ", shaft ultimate strength (without buckling)")
 
             RES.PultSTR(MyN) = HP(SP.Index).Qshaft
             ' The design capacity is the smaller of the two checks, and 0.5/0.6 = 0.833 is the 5/6
@@ -100,10 +100,10 @@ Partial Module MOD_PileSettlementAnalysis
             ' and 150*0.6*0.833=75, so 60 governs.
             RES.PallSTR(MyN) = Math.Min(HP(SP.Index).Qshaft * myVal, HP(SP.Index).QuT * myVal * 0.5 / 0.6)
 
-            MyXL.Add_TwoParameterMultiply("P", "DES.CAP.STR.1", "Q", "y.Shaft", GREEK_ALPHA, "DES.STR", CStr(Math.Round(HP(SP.Index).Qshaft * myVal, Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
-            MyXL.Add_TwoParameterMultiply("P", "DES.CAP.STR.2", "Q", "ULT.Shaft", "0.833 " & GREEK_ALPHA, "DES.STR", CStr(Math.Round(HP(SP.Index).QuT * myVal * 0.5 / 0.6, Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF & " (0.833 =5/6 approximate adjustment)")
+            MyXL.Add_TwoParameterMultiply("P", "DES.CAP.STR.1", "Q", "y.Shaft", GREEK_ALPHA, "DES.STR", CStr(Math.Round(HP(SP.Index).Qshaft * myVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
+            MyXL.Add_TwoParameterMultiply("P", "DES.CAP.STR.2", "Q", "ULT.Shaft", "0.833 " & GREEK_ALPHA, "DES.STR", CStr(Math.Round(HP(SP.Index).QuT * myVal * 0.5 / 0.6, MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " (0.833 =5/6 approximate adjustment)")
 
-            MyXL.Add_TwoParameterMinComma("P", "DES.CAP.STR", "P", "DES.CAP.STR.1", "P", "DES.CAP.STR.2", CStr(Math.Round(RES.PallSTR(MyN), Project3D.GeneralInfo.RoundF)), Project3D.GeneralInfo.UnitF)
+            MyXL.Add_TwoParameterMinComma("P", "DES.CAP.STR", "P", "DES.CAP.STR.1", "P", "DES.CAP.STR.2", CStr(Math.Round(RES.PallSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF)), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
 
             If HA.ExamineDesignLife Then
                 CalculateCapacityDueToCorrosion(MyN, HP(SP.Index), MyXL, RES)

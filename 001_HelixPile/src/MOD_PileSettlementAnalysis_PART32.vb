@@ -47,7 +47,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' it prints as a positive number.
             If MyAxLoads.TotalLoadZcomp(MyN) > 0 Then
                 MyXL.Add_SimpleText("Pile is in compression for stage " & MyN)
-                MyXL.Add_SimpleEqual("F", "comp", Round(MyAxLoads.TotalLoadZcomp(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("F", "comp", Round(MyAxLoads.TotalLoadZcomp(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 PassLoadToBeamLoad(MyAxLoads, MYL, MyN, False)
 
                 ' Signs are dropped, and the larger magnitude at either end of the element is
@@ -58,7 +58,7 @@ Partial Module MOD_PileSettlementAnalysis
                 MYL.Vy = Max(Abs(STRP.PYpileRES(iSTRP).VTOP_YY), Abs(STRP.PYpileRES(iSTRP).VBOT_YY))
             Else
                 MyXL.Add_SimpleText("Pile is in tension for stage " & MyN)
-                MyXL.Add_SimpleEqual("F", "tension", Round(-MyAxLoads.TotalLoadZcomp(MyN), Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF)
+                MyXL.Add_SimpleEqual("F", "tension", Round(-MyAxLoads.TotalLoadZcomp(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 PassLoadToBeamLoad(MyAxLoads, MYL, MyN, True)
 
                 MYL.Mx = Max(Abs(STRP.PYpileRES(iSTRP).MTOP_XX), Abs(Abs(STRP.PYpileRES(iSTRP).MBOT_XX)))
@@ -96,7 +96,7 @@ Partial Module MOD_PileSettlementAnalysis
                     MYBC.Lx = 0.01
                     MYBC.Ly = 0.01
                     MyXL.Add_SimpleText("User preferences set to consider unbraced-buckling length only on section with external casing:")
-                    MyXL.Add_SimpleEqual("Unbraced length on main shaft without external casing L", "b.main", Round(0.01, 3), Project3D.GeneralInfo.UnitL & " set as a small value.")
+                    MyXL.Add_SimpleEqual("Unbraced length on main shaft without external casing L", "b.main", Round(0.01, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitL & " set as a small value.")
                 End If
             End If
 
@@ -180,7 +180,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub SetMPlsForNonHelicalSections(ByRef DS As MOD_DesignSection.DesignSection)
 
             ' Sections of type 3 or 4, and sections without steel beams, keep 0 in both arrays.
-            Dim NN As Integer = NonHelicalSections.Count - 1
+            Dim NN As Integer = ModMain.NonHelicalSections.Count - 1
             ReDim MPLwithConc(NN)
             ReDim MPLwithoutConcrete(NN)
 
@@ -205,11 +205,11 @@ Partial Module MOD_PileSettlementAnalysis
             For i As Integer = 0 To NN
 
 
-                If NonHelicalSections(i).SectionType <> 3 AndAlso NonHelicalSections(i).SectionType <> 4 Then
+                If ModMain.NonHelicalSections(i).SectionType <> 3 AndAlso ModMain.NonHelicalSections(i).SectionType <> 4 Then
 
                     Dim ConcrSec As New ConcreteSection(0)
 
-                    ConcrSec = NonHelicalSections(i).getConcreteSection
+                    ConcrSec = ModMain.NonHelicalSections(i).getConcreteSection
                     If ConcrSec.HasSteelBeams Then
 
                         ConcrSec.SetReinforcementLayerAreas()
@@ -218,7 +218,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                         myCalc.CompositeSectionSetMplMpls(ConcrSec, ConcCode, myxmlsec, NOLFS, False, False, 0, False, DS.ProjectInfo, False,
                                                           MPLwithConc(i), MPLwithoutConcrete(i), mySteelFR1,
-                                                          RebarSteel, Concrete)
+                                                          ModMain.RebarSteel, ModMain.Concrete)
 
                     End If
                 End If

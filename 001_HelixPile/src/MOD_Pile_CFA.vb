@@ -117,7 +117,7 @@ Module MOD_Pile_CFA
                 If MySVE > 0 Then
                     Dim DELTA As Double = MySL.FR : If IsRAD = False Then DELTA = DELTA * Math.PI / 180.0#
                     mKso = fs_kpa / (Math.Tan(DELTA) * MySVE)
-                    mKso = Math.Min(mKso, Rankine_Kp(DELTA, True))
+                    mKso = Math.Min(mKso, MODsoils.Rankine_Kp(DELTA, True))
                 End If
             End If
             Return mKso

@@ -282,7 +282,7 @@ Module MOD_Pile_DRILLED
             Nc = FHWA_Nc_1999(rat_Z_D)
             Su_fhwa1999 = Su
             If MyI.UnitSystem > 1 Then
-                Su_fhwa1999 *= DetermineUnitConvertorStress(MyI.UnitSystem, 1)
+                Su_fhwa1999 *= ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 1)
                 If Su_fhwa1999 < 0.5 Then
                     Nc = 0.67 * Nc
                 End If
@@ -301,7 +301,7 @@ Module MOD_Pile_DRILLED
             If MyI.UnitSystem = 1 Then
                 Return 80.0
             Else
-                Return 80.0 * DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1)).S
+                Return 80.0 * ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1)).S
             End If
         End Function
         Public Function FHWA_1999_TipResistanceSPT(ByRef n60 As Double,
@@ -341,14 +341,14 @@ Module MOD_Pile_DRILLED
                     ' cap converts with qt, so the limit holds in every unit system.
                     qt = 1.2 * n60
                     If MyI.UnitSystem > 1 Then
-                        qt *= DetermineUnitConvertorStress(1, MyI.UnitSystem)
-                        Ht_Cu *= DetermineUnitConvertorStress(1, MyI.UnitSystem)
+                        qt *= ModMain.DetermineUnitConvertorStress(1, MyI.UnitSystem)
+                        Ht_Cu *= ModMain.DetermineUnitConvertorStress(1, MyI.UnitSystem)
                     End If
                     qt = Math.Min(qt, Ht_Cu)
                 Else 'page 4-31, 4-183
                     PA = 2.12
                     If MyI.UnitSystem > 1 Then
-                        PA *= DetermineUnitConvertorStress(1, MyI.UnitSystem)
+                        PA *= ModMain.DetermineUnitConvertorStress(1, MyI.UnitSystem)
 
                     End If
                     If sigma_v > 0.0 Then
@@ -387,8 +387,8 @@ Module MOD_Pile_DRILLED
             ' Stresses are moved into unit system 1 so the 2.12 reference applies. ConvF =
             ' 1/ConvU.S then returns the result to project units.
             If MyI.UnitSystem > 1 Then
-                Dim ConvU As UnitConversion
-                ConvU = DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
+                Dim ConvU As ModMain.UnitConversion
+                ConvU = ModMain.DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
                 ConvF = 1 / ConvU.S
                 fcRock *= ConvU.fc
                 quRock *= ConvU.S
@@ -530,7 +530,7 @@ Module MOD_Pile_DRILLED
             ' 4 is in unit system 1 stress units and is converted to the project system.
             qsMax = 4
             If MyI.UnitSystem > 1 Then
-                ConvF = DetermineUnitConvertorStress(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
+                ConvF = ModMain.DetermineUnitConvertorStress(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
                 qsMax *= ConvF
             End If
             Return qsMax
@@ -562,7 +562,7 @@ Module MOD_Pile_DRILLED
                     Dim qa As Double = qu
                     Dim factor As Double = 0.5
                     If MyI.UnitSystem <> 2 Then
-                        qa *= DetermineUnitConvertorStress(MyI.UnitSystem, 2)
+                        qa *= ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 2)
                     End If
 
                     ' qa is in unit system 2 here, and the power law only runs when qa is at least
@@ -571,7 +571,7 @@ Module MOD_Pile_DRILLED
                     If qa >= factor Then
                         qs = 4830 * ((qa / 1000) ^ 0.51)
                         If MyI.UnitSystem <> 2 Then
-                            qs *= DetermineUnitConvertorStress(2, MyI.UnitSystem)
+                            qs *= ModMain.DetermineUnitConvertorStress(2, MyI.UnitSystem)
                         End If
                     End If
 
@@ -746,7 +746,7 @@ Module MOD_Pile_DRILLED
             ' The diameter is converted to unit system 1 before the 11.9 lower limit is tested.
             ' The shaft must exceed it to qualify.
             If MyI.UnitSystem > 1 Then
-                D *= DetermineUnitConvertor(MyI.UnitSystem, 1).Dx
+                D *= ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1).Dx
 
             End If
             If D <= 11.9 Then
@@ -800,7 +800,7 @@ Module MOD_Pile_DRILLED
                         If MyI.UnitSystem > 1 Then
                             ' Lim1 is 2.0 in unit system 1 stress units, converted to the project
                             ' system before comparing with c.
-                            Lim1 *= DetermineUnitConvertorStress(MyI.UnitSystem, 1)
+                            Lim1 *= ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 1)
                         End If
 
                         If sl.c >= Lim1 Then
@@ -1035,7 +1035,7 @@ Module MOD_Pile_DRILLED
                     Else
                         Dim Lim1 As Double = 2.0
                         If MyI.UnitSystem > 1 Then
-                            Lim1 *= DetermineUnitConvertorStress(MyI.UnitSystem, 1)
+                            Lim1 *= ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 1)
                         End If
 
                         If sl.c >= Lim1 Then
@@ -1074,8 +1074,8 @@ Module MOD_Pile_DRILLED
             Ksu = Su
             qMax = 80
             If MyI.UnitSystem <> 1 Then
-                Ksu *= DetermineUnitConvertorStress(MyI.UnitSystem, 1)
-                qMax *= DetermineUnitConvertorStress(1, MyI.UnitSystem)
+                Ksu *= ModMain.DetermineUnitConvertorStress(MyI.UnitSystem, 1)
+                qMax *= ModMain.DetermineUnitConvertorStress(1, MyI.UnitSystem)
             End If
 
             ' D must be nonzero.
@@ -1116,7 +1116,7 @@ Module MOD_Pile_DRILLED
                     Else
                         ' The cap of 50 is converted into project units so that Qu stays in
                         ' project units.
-                        Su_Limit50ksf = Limit50 * DetermineUnitConvertorStress(1, MyI.UnitSystem)
+                        Su_Limit50ksf = Limit50 * ModMain.DetermineUnitConvertorStress(1, MyI.UnitSystem)
                         qA = 5.0 * Su_Limit50ksf
                         Call myxml.Add_SimpleText("Unconfined strength = 2 x SuMax limited SuMax to 50 ksf")
                         myxml.Add_SimpleEqual("S", "u", CStr(Math.Round(Su, MyI.RoundF + 1)), MyI.UnitS)
@@ -1160,7 +1160,7 @@ Module MOD_Pile_DRILLED
             If MyI.UnitSystem > 1 Then
                 ' 4 in unit system 1 is converted to project stress units, and z is converted to
                 ' feet for the beta fits.
-                qsUo *= DetermineUnitConvertorStress(1, MyI.UnitSystem)
+                qsUo *= ModMain.DetermineUnitConvertorStress(1, MyI.UnitSystem)
             End If
 
             zBETA = z

@@ -382,10 +382,10 @@ Module MOD_Pile_Settlement_Acceptance
                 ' diameter. Other segments pass 1.
                 If HP.Li(HRES.StressPoints(MyN).Lid(i)).IsTampered Then
                     Dim DAtX As Object
-                    DAtX = NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i)).getD(HRES.StressPoints(MyN).percentageL(i), HP.Li(HRES.StressPoints(MyN).Lid(i)).PreviousSection, True) / NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i)).getD()
-                    Ks(i) = HP.Kaxial_NH(NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i)), Ls, MyI, LoadType, True, DAtX)
+                    DAtX = ModMain.NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i)).getD(HRES.StressPoints(MyN).percentageL(i), HP.Li(HRES.StressPoints(MyN).Lid(i)).PreviousSection, True) / ModMain.NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i)).getD()
+                    Ks(i) = HP.Kaxial_NH(ModMain.NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i)), Ls, MyI, LoadType, True, DAtX)
                 Else
-                    Ks(i) = HP.Kaxial_NH(NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i)), Ls, MyI, LoadType, False, 1)
+                    Ks(i) = HP.Kaxial_NH(ModMain.NonHelicalSections(HRES.StressPoints(MyN).NHsectionID(i)), Ls, MyI, LoadType, False, 1)
                 End If
                 ' Segments act as springs in series, so 1/K is the sum of 1/Ki. Non-positive
                 ' stiffnesses are skipped.

@@ -13,23 +13,23 @@ Partial Module MOD_PyPile
                 ' does not misplace a node. A node strictly inside a section gets that section's
                 ' half-diameter.
                 If Math.Round(Lop - Li(v).Li, 4) > Math.Round(z, 4) And Math.Round(Lop - Li(v).Lf, 4) < Math.Round(z, 4) Then
-                    getPerimeterAtZ = {NonHelicalSections(Li(v).NonHelicalIndex).getD * GeneralInfo.ConvDX / 2}
+                    getPerimeterAtZ = {ModMain.NonHelicalSections(Li(v).NonHelicalIndex).getD * MOD_3D_Project.GeneralInfo.ConvDX / 2}
                     Exit Function
                 End If
             Next
             If Math.Round(Lop - Li(0).Li, 4) = Math.Round(z, 4) Then
-                getPerimeterAtZ = {NonHelicalSections(Li(0).NonHelicalIndex).getD * GeneralInfo.ConvDX / 2}
+                getPerimeterAtZ = {ModMain.NonHelicalSections(Li(0).NonHelicalIndex).getD * MOD_3D_Project.GeneralInfo.ConvDX / 2}
             ElseIf Math.Round(Lop - Li.Last.Lf, 4) = Math.Round(z, 4) Then
-                getPerimeterAtZ = {NonHelicalSections(Li.Last.NonHelicalIndex).getD * GeneralInfo.ConvDX / 2}
+                getPerimeterAtZ = {ModMain.NonHelicalSections(Li.Last.NonHelicalIndex).getD * MOD_3D_Project.GeneralInfo.ConvDX / 2}
             Else
                 ' At an interior joint two half-diameters are returned, upper section then lower,
                 ' unless both diameters agree to 4 decimals.
                 For v = 0 To Li.Count - 2
                     If Math.Round(Lop - Li(v).Lf, 4) = Math.Round(z, 4) Then
-                        If Math.Round(NonHelicalSections(Li(v).NonHelicalIndex).getD, 4) = Math.Round(NonHelicalSections(Li(v + 1).NonHelicalIndex).getD, 4) Then
-                            getPerimeterAtZ = {NonHelicalSections(Li(v).NonHelicalIndex).getD * GeneralInfo.ConvDX / 2}
+                        If Math.Round(ModMain.NonHelicalSections(Li(v).NonHelicalIndex).getD, 4) = Math.Round(ModMain.NonHelicalSections(Li(v + 1).NonHelicalIndex).getD, 4) Then
+                            getPerimeterAtZ = {ModMain.NonHelicalSections(Li(v).NonHelicalIndex).getD * MOD_3D_Project.GeneralInfo.ConvDX / 2}
                         Else
-                            getPerimeterAtZ = {NonHelicalSections(Li(v).NonHelicalIndex).getD * GeneralInfo.ConvDX / 2, NonHelicalSections(Li(v + 1).NonHelicalIndex).getD * GeneralInfo.ConvDX / 2}
+                            getPerimeterAtZ = {ModMain.NonHelicalSections(Li(v).NonHelicalIndex).getD * MOD_3D_Project.GeneralInfo.ConvDX / 2, ModMain.NonHelicalSections(Li(v + 1).NonHelicalIndex).getD * MOD_3D_Project.GeneralInfo.ConvDX / 2}
                         End If
 
 
@@ -62,7 +62,7 @@ Partial Module MOD_PyPile
             End Try
             FileOpen(2, tclsavedir & "disphist.out", OpenMode.Output)
             For u = 1 To lateralinfo.DX.GetUpperBound(0) + 1
-                Dim dd As Double = lateralinfo.DX(u - 1) * GeneralInfo.ConvDX
+                Dim dd As Double = lateralinfo.DX(u - 1) * MOD_3D_Project.GeneralInfo.ConvDX
                 ' A zero step is written as 1e-7, so no history entry is exactly zero. The 2D
                 ' pushover in ModelTcl writes zeros unchanged.
                 If dd = 0 Then
@@ -77,20 +77,20 @@ Partial Module MOD_PyPile
             ' 21..39.
             pileele1 = PYElements.Count + 1
             pileele2 = PYElements.Count + PileElements.Count + 1
-            recordPushoverANalysis3D(1, pushoverdir + 1, pileele1, pileele2, lateralinfo.DX.GetUpperBound(0) + 1, pushoverdir, lateralinfo.UseCustomTolerance, lateralinfo.CustomTolerancePercent)
+            AnalysisFileIO.recordPushoverANalysis3D(1, pushoverdir + 1, pileele1, pileele2, lateralinfo.DX.GetUpperBound(0) + 1, pushoverdir, lateralinfo.UseCustomTolerance, lateralinfo.CustomTolerancePercent)
 
 
         End Sub
         Public Sub GetResultspushover3DfemSingle(tclsavedir As String, ByRef PY() As LateralPilePushOverResult, ByRef pushdir As Integer)
             MyScratch.WriteMSG("j.1 Read Pushover results: " & tclsavedir & "PushOver.out")
-            WaitFileToOpen(tclsavedir & "PushOverOut.out", 0.1, 1.5)
-            WaitIfFileExists(tclsavedir & "PushOverOut.out", 0.1, 1.5)
+            ModMain.WaitFileToOpen(tclsavedir & "PushOverOut.out", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclsavedir & "PushOverOut.out", 0.1, 1.5)
 
             MyScratch.WriteMSG("j.1 Read pile stresses: " & tclsavedir & "stressPile.txt")
-            WaitFileToOpen(tclsavedir & "stressPile" & 1 & ".txt", 0.1, 2.5)
-            WaitIfFileExists(tclsavedir & "stressPile" & 1 & ".txt", 0.1, 2.5)
+            ModMain.WaitFileToOpen(tclsavedir & "stressPile" & 1 & ".txt", 0.1, 2.5)
+            ModMain.WaitIfFileExists(tclsavedir & "stressPile" & 1 & ".txt", 0.1, 2.5)
 
-            getPushoverFY(tclsavedir, PY, pushdir)
+            OpenSeesOperator.getPushoverFY(tclsavedir, PY, pushdir)
 
             Dim lenx As Integer = PY.Length
             ' Deletes stressPile1 to stressPileN, N = PY.Length, so the next run's wait does not
@@ -294,7 +294,7 @@ Partial Module MOD_PyPile
                     PileElements(p - 1).recordtrapezoidalLoad()
                 Next
                 PrintLine(1, "}")
-                recordStaticANalysis(lateralinfo.UseCustomTolerance, lateralinfo.CustomTolerancePercent)
+                AnalysisFileIO.recordStaticANalysis(lateralinfo.UseCustomTolerance, lateralinfo.CustomTolerancePercent)
                 PrintLine(1, "set Disp  [ open " & Chr(34) & "disp.txt" & Chr(34) & " w+]")
                 ' Upper bounds in these Tcl loops are exclusive, hence the +1.
                 PrintLine(1, "for {set i 1} {$i < " & PileNodes.Count + 1 & "} {incr i} {")
@@ -330,18 +330,18 @@ Partial Module MOD_PyPile
 
                 FileOpen(2, tclSaveDir & "disphist.out", OpenMode.Output)
                 For u = 1 To lateralinfo.DX.GetUpperBound(0) + 1
-                    PrintLine(2, lateralinfo.DX(u - 1) * GeneralInfo.ConvDX)
+                    PrintLine(2, lateralinfo.DX(u - 1) * MOD_3D_Project.GeneralInfo.ConvDX)
                 Next
                 FileClose(2)
 
                 pileele1 = PYElements.Count + 1
                 pileele2 = PYElements.Count + PileElements.Count + 1
-                recordPushoverANalysis(1, 1, pileele1, pileele2, lateralinfo.DX.GetUpperBound(0) + 1)
+                AnalysisFileIO.recordPushoverANalysis(1, 1, pileele1, pileele2, lateralinfo.DX.GetUpperBound(0) + 1)
                 FileClose(1)
             End If
 
-            RunTcl(tclSaveDir, tclfileName, 0)
-            getExitCode(tclSaveDir, 0)
+            AnalysisFileIO.RunTcl(tclSaveDir, tclfileName, 0)
+            AnalysisFileIO.getExitCode(tclSaveDir, 0)
 
         End Sub
 

@@ -13,22 +13,22 @@ Partial Module MOD_PyPile
                 MyScratch.WriteMSG("j.1 Read displacements: " + tclSaveDir + "disp.txt")
                 ' Every result file passes through both waits before its reader is called; keep
                 ' that pairing for any new file.
-                WaitFileToOpen(tclSaveDir + "disp.txt", 0.1, 1.5)
-                WaitIfFileExists(tclSaveDir + "disp.txt", 0.1, 1.5)
-                getDisplacements(tclSaveDir, stress, theta)
+                ModMain.WaitFileToOpen(tclSaveDir + "disp.txt", 0.1, 1.5)
+                ModMain.WaitIfFileExists(tclSaveDir + "disp.txt", 0.1, 1.5)
+                OpenSeesOperator.getDisplacements(tclSaveDir, stress, theta)
 
                 ' read stresses in PY
                 MyScratch.WriteMSG("j.1 Read stresses: " + tclSaveDir + "stressPY.txt")
-                WaitFileToOpen(tclSaveDir + "stressPY.txt", 0.1, 1.5)
-                WaitIfFileExists(tclSaveDir + "stressPY.txt", 0.1, 1.5)
+                ModMain.WaitFileToOpen(tclSaveDir + "stressPY.txt", 0.1, 1.5)
+                ModMain.WaitIfFileExists(tclSaveDir + "stressPY.txt", 0.1, 1.5)
 
-                getPYstress(tclSaveDir, stress, PileNodes)
+                OpenSeesOperator.getPYstress(tclSaveDir, stress, PileNodes)
 
                 ' read stresses in piles
                 MyScratch.WriteMSG("j.1 Read pile stresses: " + tclSaveDir + "stressPile.txt")
-                WaitFileToOpen(tclSaveDir + "stressPile.txt", 0.1, 1.5)
-                WaitIfFileExists(tclSaveDir + "stressPile.txt", 0.1, 1.5)
-                getPileStress(tclSaveDir, stress)
+                ModMain.WaitFileToOpen(tclSaveDir + "stressPile.txt", 0.1, 1.5)
+                ModMain.WaitIfFileExists(tclSaveDir + "stressPile.txt", 0.1, 1.5)
+                OpenSeesOperator.getPileStress(tclSaveDir, stress)
                 ' In debug mode the solver files stay on disk for inspection. Leaving early skips
                 ' only the deletion, which is the last step.
                 If debugLateralAnalysis = True Then
@@ -43,16 +43,16 @@ Partial Module MOD_PyPile
                 ' PUSHOVER
                 ' read results from push-over analysis ad update the stressPY
                 MyScratch.WriteMSG("j.1 Read Pushover results: " + tclSaveDir + "PushOver.out")
-                WaitFileToOpen(tclSaveDir + "PushOverOut.out", 0.1, 1.5)
-                WaitIfFileExists(tclSaveDir + "PushOverOut.out", 0.1, 1.5)
+                ModMain.WaitFileToOpen(tclSaveDir + "PushOverOut.out", 0.1, 1.5)
+                ModMain.WaitIfFileExists(tclSaveDir + "PushOverOut.out", 0.1, 1.5)
                 ' read stresses in piles
                 MyScratch.WriteMSG("j.1 Read pile stresses: " + tclSaveDir + "stressPile.txt")
                 ' Only the file numbered PY.Length is waited for. stressPile1 to
                 ' stressPile(PY.Length - 1) must already exist, and all of them are deleted below.
-                WaitFileToOpen(tclSaveDir + "stressPile" + PY.Length.ToString + ".txt", 0.1, 2.5)
-                WaitIfFileExists(tclSaveDir + "stressPile" + PY.Length.ToString + ".txt", 0.1, 2.5)
+                ModMain.WaitFileToOpen(tclSaveDir + "stressPile" + PY.Length.ToString + ".txt", 0.1, 2.5)
+                ModMain.WaitIfFileExists(tclSaveDir + "stressPile" + PY.Length.ToString + ".txt", 0.1, 2.5)
                 ' This path always passes push direction 0.
-                getPushoverFY(tclSaveDir, PY, 0)
+                OpenSeesOperator.getPushoverFY(tclSaveDir, PY, 0)
                 If debugLateralAnalysis = False Then
                     Dim i As Integer
                     For i = 1 To PY.Length
@@ -75,20 +75,20 @@ Partial Module MOD_PyPile
 
                 ' STATIC ANALYZIS 
                 ' read displacements
-                WaitFileToOpen(tclSaveDir + "disp.txt", 0.1, 1.5)
-                WaitIfFileExists(tclSaveDir + "disp.txt", 0.1, 1.5)
-                getDisplacements3dsingle(tclSaveDir, stress, theta)
+                ModMain.WaitFileToOpen(tclSaveDir + "disp.txt", 0.1, 1.5)
+                ModMain.WaitIfFileExists(tclSaveDir + "disp.txt", 0.1, 1.5)
+                OpenSeesOperator.getDisplacements3dsingle(tclSaveDir, stress, theta)
 
                 ' read stresses in PY
-                WaitFileToOpen(tclSaveDir + "stressPY.txt", 0.1, 1.5)
-                WaitIfFileExists(tclSaveDir + "stressPY.txt", 0.1, 1.5)
+                ModMain.WaitFileToOpen(tclSaveDir + "stressPY.txt", 0.1, 1.5)
+                ModMain.WaitIfFileExists(tclSaveDir + "stressPY.txt", 0.1, 1.5)
 
-                getPYstress3dsingle(tclSaveDir, stress, PileNodes)
+                OpenSeesOperator.getPYstress3dsingle(tclSaveDir, stress, PileNodes)
 
                 ' read stresses in piles
-                WaitFileToOpen(tclSaveDir + "stressPile.txt", 0.1, 1.5)
-                WaitIfFileExists(tclSaveDir + "stressPile.txt", 0.1, 1.5)
-                getPileStress3dsingle(tclSaveDir, stress)
+                ModMain.WaitFileToOpen(tclSaveDir + "stressPile.txt", 0.1, 1.5)
+                ModMain.WaitIfFileExists(tclSaveDir + "stressPile.txt", 0.1, 1.5)
+                OpenSeesOperator.getPileStress3dsingle(tclSaveDir, stress)
                 updateGlobalStresses(stress)
 
                 If debugLateralAnalysis = False Then
@@ -117,14 +117,14 @@ Partial Module MOD_PyPile
                 ' PUSHOVER
                 ' read results from push-over analysis ad update the stressPY
                 MyScratch.WriteMSG("j.1 Read Pushover results: " + tclSaveDir + "PushOver.out")
-                WaitFileToOpen(tclSaveDir + "PushOverOut.out", 0.1, 1.5)
-                WaitIfFileExists(tclSaveDir + "PushOverOut.out", 0.1, 1.5)
+                ModMain.WaitFileToOpen(tclSaveDir + "PushOverOut.out", 0.1, 1.5)
+                ModMain.WaitIfFileExists(tclSaveDir + "PushOverOut.out", 0.1, 1.5)
 
                 ' read stresses in piles
                 MyScratch.WriteMSG("j.1 Read pile stresses: " + tclSaveDir + "stressPile.txt")
-                WaitFileToOpen(tclSaveDir + "stressPile" + PY.Length.ToString + ".txt", 0.1, 2.5)
-                WaitIfFileExists(tclSaveDir + "stressPile" + PY.Length.ToString + ".txt", 0.1, 2.5)
-                getPushoverFY(tclSaveDir, PY, pushdir)
+                ModMain.WaitFileToOpen(tclSaveDir + "stressPile" + PY.Length.ToString + ".txt", 0.1, 2.5)
+                ModMain.WaitIfFileExists(tclSaveDir + "stressPile" + PY.Length.ToString + ".txt", 0.1, 2.5)
+                OpenSeesOperator.getPushoverFY(tclSaveDir, PY, pushdir)
                 ' As in analysisResults, debug mode keeps the numbered stressPile files and
                 ' PushoverOut.out.
                 If debugLateralAnalysis = True Then
@@ -138,20 +138,20 @@ Partial Module MOD_PyPile
             ElseIf lateralinfo.AnalysisType = 2 Then
                 ' DYNAMIC ANALYZIS 
                 ' read displacements
-                WaitFileToOpen(tclSaveDir + "disp.txt", 0.1, 1.5)
-                WaitIfFileExists(tclSaveDir + "disp.txt", 0.1, 1.5)
-                getDisplacements3dsingle(tclSaveDir, stress, theta)
+                ModMain.WaitFileToOpen(tclSaveDir + "disp.txt", 0.1, 1.5)
+                ModMain.WaitIfFileExists(tclSaveDir + "disp.txt", 0.1, 1.5)
+                OpenSeesOperator.getDisplacements3dsingle(tclSaveDir, stress, theta)
 
                 ' read stresses in PY
-                WaitFileToOpen(tclSaveDir + "stressPY.txt", 0.1, 1.5)
-                WaitIfFileExists(tclSaveDir + "stressPY.txt", 0.1, 1.5)
+                ModMain.WaitFileToOpen(tclSaveDir + "stressPY.txt", 0.1, 1.5)
+                ModMain.WaitIfFileExists(tclSaveDir + "stressPY.txt", 0.1, 1.5)
 
-                getPYstress3dsingle(tclSaveDir, stress, PileNodes)
+                OpenSeesOperator.getPYstress3dsingle(tclSaveDir, stress, PileNodes)
 
                 ' read stresses in piles
-                WaitFileToOpen(tclSaveDir + "stressPile.txt", 0.1, 1.5)
-                WaitIfFileExists(tclSaveDir + "stressPile.txt", 0.1, 1.5)
-                getPileStress3dsingle(tclSaveDir, stress)
+                ModMain.WaitFileToOpen(tclSaveDir + "stressPile.txt", 0.1, 1.5)
+                ModMain.WaitIfFileExists(tclSaveDir + "stressPile.txt", 0.1, 1.5)
+                OpenSeesOperator.getPileStress3dsingle(tclSaveDir, stress)
                 updateGlobalStresses(stress)
 
                 If debugLateralAnalysis = False Then
@@ -177,19 +177,19 @@ Partial Module MOD_PyPile
                 ' Step files are numbered 0 to DYN_N - 1. The unnumbered disp, stressPY and
                 ' stressPile files read above are separate and already deleted.
                 For ti = 0 To lateralinfo.DYN_N - 1
-                    WaitFileToOpen(tclSaveDir + "disp" + ti.ToString + ".txt", 0.1, 1.5)
-                    WaitIfFileExists(tclSaveDir + "disp" + ti.ToString + ".txt", 0.1, 1.5)
-                    getDisplacements3dsingleDyna(tclSaveDir, ti, stress, theta)
+                    ModMain.WaitFileToOpen(tclSaveDir + "disp" + ti.ToString + ".txt", 0.1, 1.5)
+                    ModMain.WaitIfFileExists(tclSaveDir + "disp" + ti.ToString + ".txt", 0.1, 1.5)
+                    OpenSeesOperator.getDisplacements3dsingleDyna(tclSaveDir, ti, stress, theta)
 
                     ' read stresses in PY
-                    WaitFileToOpen(tclSaveDir + "stressPY" + ti.ToString + ".txt", 0.1, 1.5)
-                    WaitIfFileExists(tclSaveDir + "stressPY" + ti.ToString + ".txt", 0.1, 1.5)
+                    ModMain.WaitFileToOpen(tclSaveDir + "stressPY" + ti.ToString + ".txt", 0.1, 1.5)
+                    ModMain.WaitIfFileExists(tclSaveDir + "stressPY" + ti.ToString + ".txt", 0.1, 1.5)
 
-                    getPYstress3dsingleDyna(tclSaveDir, ti, stress, PileNodes)
+                    OpenSeesOperator.getPYstress3dsingleDyna(tclSaveDir, ti, stress, PileNodes)
 
                     ' read stresses in piles
-                    WaitFileToOpen(tclSaveDir + "stressPile" + ti.ToString + ".txt", 0.1, 1.5)
-                    WaitIfFileExists(tclSaveDir + "stressPile" + ti.ToString + ".txt", 0.1, 1.5)
+                    ModMain.WaitFileToOpen(tclSaveDir + "stressPile" + ti.ToString + ".txt", 0.1, 1.5)
+                    ModMain.WaitIfFileExists(tclSaveDir + "stressPile" + ti.ToString + ".txt", 0.1, 1.5)
                     getPileStress3dsingledyna(tclSaveDir, ti, stress)
                     updateGlobalStressesDyna(ti, stress)
 
@@ -214,21 +214,21 @@ Partial Module MOD_PyPile
             Dim debugLateralAnalysis As Boolean = ModMain.debugLateralAnalysis
 
             ' read displacements
-            WaitFileToOpen(tclSaveDir + "disp" + index + ".txt", 0.1, 1.5)
-            WaitIfFileExists(tclSaveDir + "disp" + index + ".txt", 0.1, 1.5)
+            ModMain.WaitFileToOpen(tclSaveDir + "disp" + index + ".txt", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclSaveDir + "disp" + index + ".txt", 0.1, 1.5)
             ' Group readers also take planAngle; the single-pile readers use theta only.
-            getDisplacementsPilegroup(index, tclSaveDir, stress, theta, planAngle)
+            OpenSeesOperator.getDisplacementsPilegroup(index, tclSaveDir, stress, theta, planAngle)
 
             ' read stresses in PY
-            WaitFileToOpen(tclSaveDir + "stressPY" + index + ".txt", 0.1, 1.5)
-            WaitIfFileExists(tclSaveDir + "stressPY" + index + ".txt", 0.1, 1.5)
+            ModMain.WaitFileToOpen(tclSaveDir + "stressPY" + index + ".txt", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclSaveDir + "stressPY" + index + ".txt", 0.1, 1.5)
 
-            getPYstressPilegroup(index, tclSaveDir, stress, PileNodes)
+            OpenSeesOperator.getPYstressPilegroup(index, tclSaveDir, stress, PileNodes)
 
             ' read stresses in piles
-            WaitFileToOpen(tclSaveDir + "stressPile" + index + ".txt", 0.1, 1.5)
-            WaitIfFileExists(tclSaveDir + "stressPile" + index + ".txt", 0.1, 1.5)
-            getPileStressPilegroup(index, tclSaveDir, stress)
+            ModMain.WaitFileToOpen(tclSaveDir + "stressPile" + index + ".txt", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclSaveDir + "stressPile" + index + ".txt", 0.1, 1.5)
+            OpenSeesOperator.getPileStressPilegroup(index, tclSaveDir, stress)
 
             updateGlobalStresses(stress)
 
@@ -255,9 +255,9 @@ Partial Module MOD_PyPile
             Dim debugLateralAnalysis As Boolean = ModMain.debugLateralAnalysis
 
             ' read displacements
-            WaitFileToOpen(tclSaveDir + "eigen" + eigenmode.ToString + "pile" + index + ".txt", 0.1, 1.5)
-            WaitIfFileExists(tclSaveDir + "eigen" + eigenmode.ToString + "pile" + index + ".txt", 0.1, 1.5)
-            getDisplacementsPilegroupEigen(index, eigenmode, tclSaveDir, stress, theta, planAngle)
+            ModMain.WaitFileToOpen(tclSaveDir + "eigen" + eigenmode.ToString + "pile" + index + ".txt", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclSaveDir + "eigen" + eigenmode.ToString + "pile" + index + ".txt", 0.1, 1.5)
+            OpenSeesOperator.getDisplacementsPilegroupEigen(index, eigenmode, tclSaveDir, stress, theta, planAngle)
 
         End Sub
 
@@ -270,19 +270,19 @@ Partial Module MOD_PyPile
             Dim debugLateralAnalysis As Boolean = ModMain.debugLateralAnalysis
 
             ' read displacements
-            WaitFileToOpen(tclSaveDir + "disp" + index + "dyn" + t.ToString + ".txt", 0.1, 1.5)
-            WaitIfFileExists(tclSaveDir + "disp" + index + "dyn" + t.ToString + ".txt", 0.1, 1.5)
-            getDisplacementsgroupDyna(tclSaveDir, index, t, stress, theta)
+            ModMain.WaitFileToOpen(tclSaveDir + "disp" + index + "dyn" + t.ToString + ".txt", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclSaveDir + "disp" + index + "dyn" + t.ToString + ".txt", 0.1, 1.5)
+            OpenSeesOperator.getDisplacementsgroupDyna(tclSaveDir, index, t, stress, theta)
 
             ' read stresses in PY
-            WaitFileToOpen(tclSaveDir + "stressPY" + index + "dyn" + t.ToString + ".txt", 0.1, 1.5)
-            WaitIfFileExists(tclSaveDir + "stressPY" + index + "dyn" + t.ToString + ".txt", 0.1, 1.5)
+            ModMain.WaitFileToOpen(tclSaveDir + "stressPY" + index + "dyn" + t.ToString + ".txt", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclSaveDir + "stressPY" + index + "dyn" + t.ToString + ".txt", 0.1, 1.5)
 
-            getPYstressGroupDyna(tclSaveDir, index, t, stress, PileNodes)
+            OpenSeesOperator.getPYstressGroupDyna(tclSaveDir, index, t, stress, PileNodes)
 
             ' read stresses in piles
-            WaitFileToOpen(tclSaveDir + "stressPile" + index + "dyn" + t.ToString + ".txt", 0.1, 1.5)
-            WaitIfFileExists(tclSaveDir + "stressPile" + index + "dyn" + t.ToString + ".txt", 0.1, 1.5)
+            ModMain.WaitFileToOpen(tclSaveDir + "stressPile" + index + "dyn" + t.ToString + ".txt", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclSaveDir + "stressPile" + index + "dyn" + t.ToString + ".txt", 0.1, 1.5)
             getPileStressGroupdyna(tclSaveDir, index, t, stress)
 
             updateGlobalStressesDyna(t, stress)
@@ -304,20 +304,20 @@ Partial Module MOD_PyPile
             Dim debugLateralAnalysis As Boolean = ModMain.debugLateralAnalysis
 
             ' read displacements
-            WaitFileToOpen(tclSaveDir + "disp" + index + ".txt", 0.1, 1.5)
-            WaitIfFileExists(tclSaveDir + "disp" + index + ".txt", 0.1, 1.5)
-            getDisplacementsPilegroup(index, tclSaveDir, stress, theta, planAngle)
+            ModMain.WaitFileToOpen(tclSaveDir + "disp" + index + ".txt", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclSaveDir + "disp" + index + ".txt", 0.1, 1.5)
+            OpenSeesOperator.getDisplacementsPilegroup(index, tclSaveDir, stress, theta, planAngle)
 
             ' read stresses in PY
-            WaitFileToOpen(tclSaveDir + "stressPY" + index + ".txt", 0.1, 1.5)
-            WaitIfFileExists(tclSaveDir + "stressPY" + index + ".txt", 0.1, 1.5)
+            ModMain.WaitFileToOpen(tclSaveDir + "stressPY" + index + ".txt", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclSaveDir + "stressPY" + index + ".txt", 0.1, 1.5)
 
-            getPYstressPilegroup(index, tclSaveDir, stress, PileNodes)
+            OpenSeesOperator.getPYstressPilegroup(index, tclSaveDir, stress, PileNodes)
 
             ' read stresses in piles
-            WaitFileToOpen(tclSaveDir + "stressPile" + index + ".txt", 0.1, 1.5)
-            WaitIfFileExists(tclSaveDir + "stressPile" + index + ".txt", 0.1, 1.5)
-            getPileStressPilegroup(index, tclSaveDir, stress)
+            ModMain.WaitFileToOpen(tclSaveDir + "stressPile" + index + ".txt", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclSaveDir + "stressPile" + index + ".txt", 0.1, 1.5)
+            OpenSeesOperator.getPileStressPilegroup(index, tclSaveDir, stress)
 
             updateGlobalStresses(stress)
 
@@ -345,16 +345,16 @@ Partial Module MOD_PyPile
             Dim debugLateralAnalysis As Boolean = ModMain.debugLateralAnalysis
 
             ' read displacements
-            WaitFileToOpen(tclSaveDir + "disp" + index + ".txt", 0.1, 1.5)
-            WaitIfFileExists(tclSaveDir + "disp" + index + ".txt", 0.1, 1.5)
+            ModMain.WaitFileToOpen(tclSaveDir + "disp" + index + ".txt", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclSaveDir + "disp" + index + ".txt", 0.1, 1.5)
             ' Solver output goes into stressFEM, while stress keeps its own Z stations and
             ' receives interpolated values below.
-            getDisplacementsPilegroup(index, tclSaveDir, stressFEM, theta, planAngle)
+            OpenSeesOperator.getDisplacementsPilegroup(index, tclSaveDir, stressFEM, theta, planAngle)
 
             ' read stresses in piles
-            WaitFileToOpen(tclSaveDir + "stressPile" + index + ".txt", 0.1, 1.5)
-            WaitIfFileExists(tclSaveDir + "stressPile" + index + ".txt", 0.1, 1.5)
-            getPileStressPilegroup(index, tclSaveDir, stressFEM)
+            ModMain.WaitFileToOpen(tclSaveDir + "stressPile" + index + ".txt", 0.1, 1.5)
+            ModMain.WaitIfFileExists(tclSaveDir + "stressPile" + index + ".txt", 0.1, 1.5)
+            OpenSeesOperator.getPileStressPilegroup(index, tclSaveDir, stressFEM)
 
             ' stress.Z is indexed with the same ni as stress.PYpileRES, so it needs at least as
             ' many entries.

@@ -20,9 +20,9 @@ Module MOD_PyPileGroup
             g0 = 9.81
             ' g0 is 9.81 in SI and 32.1768 in imperial units. Mass density is the converted unit
             ' weight divided by g0, for example 24 / 9.81 ≈ 2.45.
-            If Project3D.GeneralInfo.UnitSystem = eUnitSystem.IMP Then g0 = 32.1768
+            If MOD_3D_Project.Project3D.GeneralInfo.UnitSystem = eUnitSystem.IMP Then g0 = 32.1768
 
-            slab.modify(h, E, v, Project3D.GeneralInfo.ConvG * g, Project3D.GeneralInfo.ConvG * g / g0, perimeter, Me.xc, Me.yc, piles, IgnorePileCapWeight, RigidPerimeterConnection)
+            slab.modify(h, E, v, MOD_3D_Project.Project3D.GeneralInfo.ConvG * g, MOD_3D_Project.Project3D.GeneralInfo.ConvG * g / g0, perimeter, Me.xc, Me.yc, piles, IgnorePileCapWeight, RigidPerimeterConnection)
 
             ' The slab origin is set before createSlabArbitraryShape builds the mesh.
             slab.x = xslab
@@ -122,7 +122,7 @@ Module MOD_PyPileGroup
             ' Tolerances and the pushover displacement list come from the first stage of the first
             ' design section, not from latoptions. The dynamic run further down uses latoptions
             ' instead.
-            Dim latoptionsLPILE As LateralPileAnalysisAssumptions = DesignSections(st).Stages(0).HelicalSettings.LateralAssume
+            Dim latoptionsLPILE As LateralPileAnalysisAssumptions = MOD_3D_Project.DesignSections(st).Stages(0).HelicalSettings.LateralAssume
 
             If latoptions.RunEigenAnalysis Then
 
@@ -144,7 +144,7 @@ Module MOD_PyPileGroup
                 recordEigenAnalysis(latoptions.NumModes)
             End If
 
-            recordStaticANalysis(latoptionsLPILE.UseCustomTolerance, latoptionsLPILE.CustomTolerancePercent)
+            AnalysisFileIO.recordStaticANalysis(latoptionsLPILE.UseCustomTolerance, latoptionsLPILE.CustomTolerancePercent)
 
             slab.RecordTCL("")
 
@@ -162,16 +162,16 @@ Module MOD_PyPileGroup
                 FileOpen(2, tclSaveDir & "disphist.out", OpenMode.Output)
                 Dim nid As Integer
                 For nid = 1 To latoptionsLPILE.DX.GetUpperBound(0) + 1
-                    PrintLine(2, latoptionsLPILE.DX(nid - 1) * GeneralInfo().ConvDX)
+                    PrintLine(2, latoptionsLPILE.DX(nid - 1) * MOD_3D_Project.GeneralInfo().ConvDX)
                 Next nid
                 FileClose(2)
 
                 ' OpenSees numbers DOFs from 1, so PushoverDOF 0 becomes DOF 1, the x translation.
-                recordPushoverANalysisPilegroup(nodepy.id, latoptions.PushoverDOF + 1, latoptionsLPILE.DX.GetUpperBound(0) + 1, latoptions.PushoverDOF, latoptionsLPILE.UseCustomTolerance, latoptionsLPILE.CustomTolerancePercent)
+                AnalysisFileIO.recordPushoverANalysisPilegroup(nodepy.id, latoptions.PushoverDOF + 1, latoptionsLPILE.DX.GetUpperBound(0) + 1, latoptions.PushoverDOF, latoptionsLPILE.UseCustomTolerance, latoptionsLPILE.CustomTolerancePercent)
                 meshresults.pushoverDOF = latoptions.PushoverDOF
             ElseIf latoptions.AnalysisType = eST.LOADDYNA Then
-                For i = 0 To TimeHistoryMultipliers.Count - 1
-                    TimeHistoryMultipliers(i).record(i + 1, tclSaveDir)
+                For i = 0 To DynamicExcitation.TimeHistoryMultipliers.Count - 1
+                    DynamicExcitation.TimeHistoryMultipliers(i).record(i + 1, tclSaveDir)
                 Next
                 Dim dynid As Integer = 2
                 slab.LoadTCLdyn(dynid)
@@ -182,8 +182,8 @@ Module MOD_PyPileGroup
             ' The script must be closed before RunTcl so the solver reads it complete.
             FileClose(1)
 
-            RunTcl(tclSaveDir, tclfileName, 0)
-            getExitCode(tclSaveDir, 0)
+            AnalysisFileIO.RunTcl(tclSaveDir, tclfileName, 0)
+            AnalysisFileIO.getExitCode(tclSaveDir, 0)
 
 
             analysisResultsPilegroupSLab(meshresults, tclSaveDir, OptTreatAsRaft, latoptions.AnalysisType = eST.PUSHOVER, "")
@@ -346,7 +346,7 @@ Module MOD_PyPileGroup
 
             Dim reader As IO.StreamReader
             Dim infoline() As String
-            WaitFileToOpen(tclSaveDir & "dispSlab" & foundationid & ".txt", 0.1F, 1.5F)
+            ModMain.WaitFileToOpen(tclSaveDir & "dispSlab" & foundationid & ".txt", 0.1F, 1.5F)
             WaitifFileExists(tclSaveDir & "dispSlab" & foundationid & ".txt", 0.1F, 1.5F)
             reader = New IO.StreamReader(tclSaveDir & "dispSlab" & foundationid & ".txt")
             Dim i As Integer
@@ -358,14 +358,14 @@ Module MOD_PyPileGroup
 
                 ' Displacements are scaled by ConvLD, while slab stresses and eigen shapes below
                 ' are stored as the solver wrote them.
-                meshresults.Dx.Add(CDbl(infoline(0)) * GeneralInfo().ConvLD)
+                meshresults.Dx.Add(CDbl(infoline(0)) * MOD_3D_Project.GeneralInfo().ConvLD)
 
-                meshresults.Dy.Add(CDbl(infoline(1)) * GeneralInfo().ConvLD)
-                meshresults.Dz.Add(CDbl(infoline(2)) * GeneralInfo().ConvLD)
+                meshresults.Dy.Add(CDbl(infoline(1)) * MOD_3D_Project.GeneralInfo().ConvLD)
+                meshresults.Dz.Add(CDbl(infoline(2)) * MOD_3D_Project.GeneralInfo().ConvLD)
 
-                meshresults.Rx.Add(CDbl(infoline(0)) * GeneralInfo().ConvLD)
-                meshresults.Ry.Add(CDbl(infoline(1)) * GeneralInfo().ConvLD)
-                meshresults.Rz.Add(CDbl(infoline(2)) * GeneralInfo().ConvLD)
+                meshresults.Rx.Add(CDbl(infoline(0)) * MOD_3D_Project.GeneralInfo().ConvLD)
+                meshresults.Ry.Add(CDbl(infoline(1)) * MOD_3D_Project.GeneralInfo().ConvLD)
+                meshresults.Rz.Add(CDbl(infoline(2)) * MOD_3D_Project.GeneralInfo().ConvLD)
 
                 i = i + 1
             End While
@@ -379,7 +379,7 @@ Module MOD_PyPileGroup
                 Dim areas As List(Of Double) = slab.calculateAreas
 
                 meshresults.areas = slab.calculateAreas
-                WaitFileToOpen(tclSaveDir & "raftstressSlab" & foundationid & ".txt", 0.1F, 1.5F)
+                ModMain.WaitFileToOpen(tclSaveDir & "raftstressSlab" & foundationid & ".txt", 0.1F, 1.5F)
                 WaitifFileExists(tclSaveDir & "raftstressSlab" & foundationid & ".txt", 0.1F, 1.5F)
                 reader = New IO.StreamReader(tclSaveDir & "raftstressSlab" & foundationid & ".txt")
                 i = 0
@@ -405,7 +405,7 @@ Module MOD_PyPileGroup
                 Next
             End If
 
-            WaitFileToOpen(tclSaveDir & "stressSlab" & foundationid & ".txt", 0.1F, 1.5F)
+            ModMain.WaitFileToOpen(tclSaveDir & "stressSlab" & foundationid & ".txt", 0.1F, 1.5F)
             WaitifFileExists(tclSaveDir & "stressSlab" & foundationid & ".txt", 0.1F, 1.5F)
             reader = New IO.StreamReader(tclSaveDir & "stressSlab" & foundationid & ".txt")
             i = 0
@@ -463,9 +463,9 @@ Module MOD_PyPileGroup
 
             If ispushover Then
                 MyScratch.WriteMSG("j.1 Read Pushover results: " & tclSaveDir & "PushOver.out")
-                WaitFileToOpen(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
+                ModMain.WaitFileToOpen(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
                 WaitifFileExists(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
-                getPushoverFYpilegroup(tclSaveDir, meshresults, 0)
+                AnalysisFileIO.getPushoverFYpilegroup(tclSaveDir, meshresults, 0)
                 If deb = False Then
                     My.Computer.FileSystem.DeleteFile(tclSaveDir & "PushoverOut.out")
                 End If
@@ -482,7 +482,7 @@ Module MOD_PyPileGroup
 
             Dim reader As IO.StreamReader
             Dim infoline() As String
-            WaitFileToOpen(tclSaveDir & "eigen" & eigenmode & "Slab" & foundationid & ".txt", 0.1F, 1.5F)
+            ModMain.WaitFileToOpen(tclSaveDir & "eigen" & eigenmode & "Slab" & foundationid & ".txt", 0.1F, 1.5F)
             WaitifFileExists(tclSaveDir & "eigen" & eigenmode & "Slab" & foundationid & ".txt", 0.1F, 1.5F)
             reader = New IO.StreamReader(tclSaveDir & "eigen" & eigenmode & "Slab" & foundationid & ".txt")
             Dim i As Integer
@@ -507,7 +507,7 @@ Module MOD_PyPileGroup
 
             Dim reader As IO.StreamReader
             Dim infoline() As String
-            WaitFileToOpen(tclSaveDir & "stressCapsprings.txt", 0.1F, 1.5F)
+            ModMain.WaitFileToOpen(tclSaveDir & "stressCapsprings.txt", 0.1F, 1.5F)
             WaitifFileExists(tclSaveDir & "stressCapsprings.txt", 0.1F, 1.5F)
             reader = New IO.StreamReader(tclSaveDir & "stressCapsprings.txt")
             Dim i As Integer
@@ -534,7 +534,7 @@ Module MOD_PyPileGroup
 
             Dim reader As IO.StreamReader
             Dim infoline() As String
-            WaitFileToOpen(tclSaveDir & "dispSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
+            ModMain.WaitFileToOpen(tclSaveDir & "dispSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
             WaitifFileExists(tclSaveDir & "dispSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
             reader = New IO.StreamReader(tclSaveDir & "dispSlab" & foundationid & "dyn" & dynId & ".txt")
             Dim i As Integer
@@ -542,14 +542,14 @@ Module MOD_PyPileGroup
             While Not reader.EndOfStream()
                 infoline = (reader.ReadLine.Split(New String() {" ", "   "}, StringSplitOptions.RemoveEmptyEntries))
 
-                meshresults.Dx.Add(CDbl(infoline(0)) * GeneralInfo().ConvLD)
+                meshresults.Dx.Add(CDbl(infoline(0)) * MOD_3D_Project.GeneralInfo().ConvLD)
 
-                meshresults.Dy.Add(CDbl(infoline(1)) * GeneralInfo().ConvLD)
-                meshresults.Dz.Add(CDbl(infoline(2)) * GeneralInfo().ConvLD)
+                meshresults.Dy.Add(CDbl(infoline(1)) * MOD_3D_Project.GeneralInfo().ConvLD)
+                meshresults.Dz.Add(CDbl(infoline(2)) * MOD_3D_Project.GeneralInfo().ConvLD)
 
-                meshresults.Rx.Add(CDbl(infoline(0)) * GeneralInfo().ConvLD)
-                meshresults.Ry.Add(CDbl(infoline(1)) * GeneralInfo().ConvLD)
-                meshresults.Rz.Add(CDbl(infoline(2)) * GeneralInfo().ConvLD)
+                meshresults.Rx.Add(CDbl(infoline(0)) * MOD_3D_Project.GeneralInfo().ConvLD)
+                meshresults.Ry.Add(CDbl(infoline(1)) * MOD_3D_Project.GeneralInfo().ConvLD)
+                meshresults.Rz.Add(CDbl(infoline(2)) * MOD_3D_Project.GeneralInfo().ConvLD)
 
                 i = i + 1
             End While
@@ -561,7 +561,7 @@ Module MOD_PyPileGroup
             If OptTreatAsRaft Then
 
                 Dim areas As List(Of Double) = slab.calculateAreas
-                WaitFileToOpen(tclSaveDir & "raftstressSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
+                ModMain.WaitFileToOpen(tclSaveDir & "raftstressSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
                 WaitifFileExists(tclSaveDir & "raftstressSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
                 reader = New IO.StreamReader(tclSaveDir & "raftstressSlab" & foundationid & "dyn" & dynId & ".txt")
                 i = 0
@@ -582,7 +582,7 @@ Module MOD_PyPileGroup
                 Next
             End If
 
-            WaitFileToOpen(tclSaveDir & "stressSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
+            ModMain.WaitFileToOpen(tclSaveDir & "stressSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
             WaitifFileExists(tclSaveDir & "stressSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
             reader = New IO.StreamReader(tclSaveDir & "stressSlab" & foundationid & "dyn" & dynId & ".txt")
             i = 0
@@ -635,9 +635,9 @@ Module MOD_PyPileGroup
 
             If ispushover Then
                 MyScratch.WriteMSG("j.1 Read Pushover results: " & tclSaveDir & "PushOver.out")
-                WaitFileToOpen(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
+                ModMain.WaitFileToOpen(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
                 WaitifFileExists(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
-                getPushoverFYpilegroup(tclSaveDir, meshresults, 0)
+                AnalysisFileIO.getPushoverFYpilegroup(tclSaveDir, meshresults, 0)
                 If deb = False Then
                     My.Computer.FileSystem.DeleteFile(tclSaveDir & "PushoverOut.out")
                 End If

@@ -612,14 +612,14 @@ Module MOD_SPT
 
             DepthTemp = MyB.EL(1) - EL
 
-            Dim WaterElevation As Double = Water_EL(MyN, X, DS1, 0)
+            Dim WaterElevation As Double = MODwater.Water_EL(MyN, X, DS1, 0)
 
             Dim VoidLoad As Double
             'here ne need to look whether water elevation is above of below
-            VoidLoad = Water_U(MyN, DS1.Stages(MyN).Water, X, EL, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
+            VoidLoad = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
 
             'here reference was initial effective stress
-            Dim MySelectedSVE As Double = SVE(MyN, X, EL, WaterElevation, VoidLoad, MyB, False, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
+            Dim MySelectedSVE As Double = ModMain.SVE(MyN, X, EL, WaterElevation, VoidLoad, MyB, False, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
 
             Dim MaxPressure As Double = 1000000000.0
 
@@ -637,20 +637,20 @@ Module MOD_SPT
                 Depth(i) = DepthTemp + i * dZ
                 Fast(i) = GetSPTatDepth(Depth(i))
 
-                MyTempSoil = SoilAt_XYZ(MyN, X, EL - i * dZ, ST, MyB, MySoils, tempUserCode, False, DS1, UseCustomLineMode, False, False)
+                MyTempSoil = ModMain.SoilAt_XYZ(MyN, X, EL - i * dZ, ST, MyB, MySoils, tempUserCode, False, DS1, UseCustomLineMode, False, False)
                 sumQtipBounds += MyTempSoil.rEur
                 ' Sample 0 uses the stress computed before the loop. Later samples recompute pore
                 ' pressure and stress only when the option is on; otherwise every sample uses the
                 ' stress at EL. WaterElevation stays fixed throughout.
                 If OptConsiderSressChanges And i > 0 Then
-                    VoidLoad = Water_U(MyN, DS1.Stages(MyN).Water, X, EL - i * dZ, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
+                    VoidLoad = MODwater.Water_U(MyN, DS1.Stages(MyN).Water, X, EL - i * dZ, DS1.ProjectInfo.UnitSystem, DS1.ProjectInfo, DS1)
                     'here reference to IINITIAL load for effective stress
-                    MySelectedSVE = SVE(MyN, X, EL - i * dZ, WaterElevation, VoidLoad, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
+                    MySelectedSVE = ModMain.SVE(MyN, X, EL - i * dZ, WaterElevation, VoidLoad, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, tempUserCode, False, P3)
                 End If
 
                 Dim soilE As Double = MODsoils.SoilModel_ReturnE(MyTempSoil, MySelectedSVE, False)
                 If ST.HelicalSettings.Soil_EstimateE_FromSPT Then
-                    Dim elevSoil As Double = Y_SurfaceGeneral(0, X, DS1)
+                    Dim elevSoil As Double = ModMain.Y_SurfaceGeneral(0, X, DS1)
                     Dim Zbelow As Double = Math.Max(elevSoil - EL, 0)
                     ' The stiffness estimate uses the section's selected record, not Me. Its depth
                     ' is taken below the ground surface at X, floored at 0.
@@ -668,11 +668,11 @@ Module MOD_SPT
                 TZ(i) = SPA.Lamda_Ave(MyTempSoil.SoilType)
                 Apile(i) = TZ(i) * Fast(i) * SPA.Lamda  'assume N=SHear strength
 
-                MyXL.Add_ThreeParameterMultiply("q", "depth." & CStr(Math.Round(Depth(i), 3)), Mod_Math.GREEK_Lamda, "soil", "N", "SPT", Mod_Math.GREEK_Lamda, "", Math.Round(TZ(i), 3), Math.Round(Fast(i), 3), Math.Round(SPA.Lamda, 4), Math.Round(Apile(i), 3), Project3D.GeneralInfo.UnitS)
+                MyXL.Add_ThreeParameterMultiply("q", "depth." & CStr(Math.Round(Depth(i), 3)), Mod_Math.GREEK_Lamda, "soil", "N", "SPT", Mod_Math.GREEK_Lamda, "", Math.Round(TZ(i), 3), Math.Round(Fast(i), 3), Math.Round(SPA.Lamda, 4), Math.Round(Apile(i), 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
 
                 If SPA.UseQmax(MyTempSoil.SoilType) Then
                     If SPA.Qmax(MyTempSoil.SoilType) < Apile(i) Then
-                        MyXL.Add_SimpleEqual("q", "depth.SOIL", Math.Round(SPA.Qmax(MyTempSoil.SoilType), 3), Project3D.GeneralInfo.UnitS & " limited by user settings")
+                        MyXL.Add_SimpleEqual("q", "depth.SOIL", Math.Round(SPA.Qmax(MyTempSoil.SoilType), 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " limited by user settings")
                         Apile(i) = SPA.Qmax(MyTempSoil.SoilType)
                     End If
                 End If
@@ -680,8 +680,8 @@ Module MOD_SPT
                 ' if type6 - customized for granular and highly weathered rock
                 If PILETYPE = 6 Then
                     If (MyTempSoil.SoilType = 0 Or MyTempSoil.SoilType = 2) AndAlso (MyTempSoil.PercentFines >= 0 And MyTempSoil.WellGradedPercent >= 0) Then
-                        Apile(i) = FHWA_CFA_Methods.FHWA_DDpiles_Qbearing_N60_SandsSilts((Fast(i)), Project3D.GeneralInfo, MyTempSoil)
-                        MyXL.Add_SimpleEqual("q", "depth", Math.Round(Apile(i), 3), Project3D.GeneralInfo.UnitS & " set according to FHWA GEC8 - Drilled-in-disp. piles")
+                        Apile(i) = FHWA_CFA_Methods.FHWA_DDpiles_Qbearing_N60_SandsSilts((Fast(i)), MOD_3D_Project.Project3D.GeneralInfo, MyTempSoil)
+                        MyXL.Add_SimpleEqual("q", "depth", Math.Round(Apile(i), 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " set according to FHWA GEC8 - Drilled-in-disp. piles")
                     End If
                 End If
 
@@ -1043,7 +1043,7 @@ L0:
             ' from the table in the ElseIf branch. A stress of zero or below leaves FR unchanged,
             ' including the user factor.
             If MySL.SoilType <> 1 And MySL.SoilType <> 5 Then
-                MyXL.Add_SimpleEqual("N", "SPT", Math.Round(nn1, 3), " at depth " & CStr(Math.Round(MyDepth1, 3)) & GeneralInfo.UnitL)
+                MyXL.Add_SimpleEqual("N", "SPT", Math.Round(nn1, 3), " at depth " & CStr(Math.Round(MyDepth1, 3)) & MOD_3D_Project.GeneralInfo.UnitL)
                 If MySVE > 0 Then
 
                     Select Case EQ_TYPE
@@ -1056,21 +1056,21 @@ L0:
                                 Temp2 = Temp2 * UnitConvert(1).S / UnitConvert(MyI.UnitSystem - 1).S
                             End If
 
-                            Dim N60corr As Double = Soil_EST_N60_LiaoWhitman(nn1, MySVE, nEfficiency, Project3D.GeneralInfo.UnitSystem, Temp2, MyXL)
+                            Dim N60corr As Double = MODsoils.Soil_EST_N60_LiaoWhitman(nn1, MySVE, nEfficiency, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem, Temp2, MyXL)
 
-                            FR = EstimateFrictionFromSPT(N60corr, MySVE, Project3D.GeneralInfo, IsRad)
+                            FR = EstimateFrictionFromSPT(N60corr, MySVE, MOD_3D_Project.Project3D.GeneralInfo, IsRad)
 
 
                         Case 2
-                            FR = EstimateFrictionFromSPT_Ftc(nn1, MySVE, Project3D.GeneralInfo, IsRad, MyXL)
+                            FR = MODsoils.EstimateFrictionFromSPT_Ftc(nn1, MySVE, MOD_3D_Project.Project3D.GeneralInfo, IsRad, MyXL)
 
                         Case 3
                             Dim Temp1_Energy_ratio_outPercent As Double = 100
                             Dim N60corr As Double
-                            N60corr = Soil_EST_N60_LiaoWhitman(nn1, MySVE, nEfficiency, Project3D.GeneralInfo.UnitSystem, Temp1_Energy_ratio_outPercent, MyXL)
-                            FR = EstimateFrictionFromSPT_KullhawyChen_2007(N60corr, IsRad, MyXL)
+                            N60corr = MODsoils.Soil_EST_N60_LiaoWhitman(nn1, MySVE, nEfficiency, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem, Temp1_Energy_ratio_outPercent, MyXL)
+                            FR = MODsoils.EstimateFrictionFromSPT_KullhawyChen_2007(N60corr, IsRad, MyXL)
                         Case 4 'estimate strength from grain size and angulirity
-                            FR = Soil_EST_FR_Sand_Nspt(nn1)
+                            FR = MODsoils.Soil_EST_FR_Sand_Nspt(nn1)
                             ' Type 2 soils take 85% of the sand angle. The table gives degrees,
                             ' converted only when radians are requested.
                             If MySL.SoilType = 2 Then
@@ -1083,7 +1083,7 @@ L0:
 
                             End If
                         Case 5
-                            Dim FR1 = Soil_EST_FR_Sand_Nspt(nn1)
+                            Dim FR1 = MODsoils.Soil_EST_FR_Sand_Nspt(nn1)
                             If MySL.SoilType = 2 Then
                                 FR1 *= 0.85
                             End If
@@ -1092,8 +1092,8 @@ L0:
                             End If
 
                             Dim Temp1_Energy_ratio_outPercent As Double = 100
-                            Dim N60corr As Double = Soil_EST_N60_LiaoWhitman(nn1, MySVE, nEfficiency, Project3D.GeneralInfo.UnitSystem, Temp1_Energy_ratio_outPercent, MyXL)
-                            Dim FR2 As Double = EstimateFrictionFromSPT_KullhawyChen_2007(N60corr, IsRad, MyXL)
+                            Dim N60corr As Double = MODsoils.Soil_EST_N60_LiaoWhitman(nn1, MySVE, nEfficiency, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem, Temp1_Energy_ratio_outPercent, MyXL)
+                            Dim FR2 As Double = MODsoils.EstimateFrictionFromSPT_KullhawyChen_2007(N60corr, IsRad, MyXL)
 
                             ' Weighted blend of the two estimates. Example: FR1=30 and FR2=35 give
                             ' 30 + 0.4 * 5 = 32.
@@ -1101,7 +1101,7 @@ L0:
                             FR = Math.Min(FR2, FR1) + weight * Math.Abs(FR2 - FR1)
                         Case 6
                             ' This routine takes the inverse flag, so True here means degrees.
-                            FR = Estimate_IGM_FrictionAngle_FHWA_1999(N60_NoDepthCorr, MySVE, Project3D.GeneralInfo, Not IsRad)
+                            FR = MODsoils.Estimate_IGM_FrictionAngle_FHWA_1999(N60_NoDepthCorr, MySVE, MOD_3D_Project.Project3D.GeneralInfo, Not IsRad)
                         Case Else
 
                     End Select
@@ -1171,7 +1171,7 @@ L0:
                 ' Non-mudstone soils leave MySL and c1 untouched.
                 SV = (nn1 * 6) / 3
                 If MyI.UnitSystem <> 2 Then
-                    SV *= DetermineUnitConvertorCohesion(2, MyI.UnitSystem)
+                    SV *= ModMain.DetermineUnitConvertorCohesion(2, MyI.UnitSystem)
                 End If
 
 
@@ -1200,18 +1200,18 @@ L0:
             ' Only type 1 soils get a value; any other type returns 0.
             If MySL.SoilType <> 1 Then Exit Function
 
-            MyXL.Add_SimpleEqual("Calculated N", "SPT", Math.Round(N60, 3), " at depth " & CStr(Math.Round(MyDepth1, 3)) & GeneralInfo.UnitL)
+            MyXL.Add_SimpleEqual("Calculated N", "SPT", Math.Round(N60, 3), " at depth " & CStr(Math.Round(MyDepth1, 3)) & MOD_3D_Project.GeneralInfo.UnitL)
 
             Dim Sout As Double
 
 
-            Sout = Soil_EST_Su_Nspt_KSF(N60, Project3D.GeneralInfo.UnitSystem, MyXL)
+            Sout = MODsoils.Soil_EST_Su_Nspt_KSF(N60, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem, MyXL)
 
             If tempUserCode.S(0).F_Su <> 1 Then
                 Dim S4 As Double = Sout
                 Sout = Sout / tempUserCode.S(0).F_Su
 
-                MyXL.Add_TwoParameterFractionExtended("S", "u.des", "S", "u.Base", "", "FS", "SU", "", Math.Round(Sout, 3), Project3D.GeneralInfo.UnitS, Math.Round(S4, 3), 0, 0, Math.Round(tempUserCode.S(0).F_Su, 3))
+                MyXL.Add_TwoParameterFractionExtended("S", "u.des", "S", "u.Base", "", "FS", "SU", "", Math.Round(Sout, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS, Math.Round(S4, 3), 0, 0, Math.Round(tempUserCode.S(0).F_Su, 3))
             End If
             Return Sout
         End Function
@@ -1234,21 +1234,21 @@ L0:
             Select Case MySL.SoilType
                 Case 0 '1-sided friction
 
-                    E1 = Soil_EST_E_RandolphNSPT(nn1, Evariance, Project3D.GeneralInfo.UnitSystem)
-                    Dim E2 As Double = Soil_EST_E_DApollonia1970(nn1, Project3D.GeneralInfo.UnitSystem)
+                    E1 = MODsoils.Soil_EST_E_RandolphNSPT(nn1, Evariance, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
+                    Dim E2 As Double = MODsoils.Soil_EST_E_DApollonia1970(nn1, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                     'calculate E based on average sands punch through depths (average)
                     S = Math.Min(E1, E2)
                 Case 3 'Gravel 
-                    S = Soil_EST_E_BowlesSandGravel2(nn1, Project3D.GeneralInfo.UnitSystem)
+                    S = MODsoils.Soil_EST_E_BowlesSandGravel2(nn1, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Case 2 'Sandy Silt
-                    S = Soil_EST_E_BowlesSiltySand(nn1, Project3D.GeneralInfo.UnitSystem)
+                    S = MODsoils.Soil_EST_E_BowlesSiltySand(nn1, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
 
 
                     ' Blends by fines fraction only for fines strictly between 0 and 100. Example:
                     ' 30% fines gives 0.3 * silty-sand E + 0.7 * Randolph E.
                     If MySL.PercentFines > 0 And MySL.PercentFines < 100 Then
-                        Dim Epure As Double = Soil_EST_E_RandolphNSPT(nn1, Evariance, Project3D.GeneralInfo.UnitSystem)
-                        Dim EpureG As Double = Soil_EST_E_DApollonia1970(nn1, Project3D.GeneralInfo.UnitSystem)
+                        Dim Epure As Double = MODsoils.Soil_EST_E_RandolphNSPT(nn1, Evariance, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
+                        Dim EpureG As Double = MODsoils.Soil_EST_E_DApollonia1970(nn1, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
 
                         Dim Epure_peel As Double = Epure
                         Dim PercentSil As Double = MySL.PercentFines / 100
@@ -1258,18 +1258,18 @@ L0:
                     End If
 
                 Case 4
-                    S = Soil_EST_E_BowlesSandGravel1(nn1, Project3D.GeneralInfo.UnitSystem)
+                    S = MODsoils.Soil_EST_E_BowlesSandGravel1(nn1, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                     If MySL.Name.ToLower.Contains("mudstone") Or MySL.Description.ToLower.Contains("mudstone") Then
-                        S = Soil_EST_E_Mudstone(nn1, Project3D.GeneralInfo.UnitSystem)
+                        S = MODsoils.Soil_EST_E_Mudstone(nn1, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                     Else
                     End If
 
                 Case 1 '2-sided friction
-                    S = Soil_EST_E_RandolphNSPT(nn1, 0.4, Project3D.GeneralInfo.UnitSystem)
+                    S = MODsoils.Soil_EST_E_RandolphNSPT(nn1, 0.4, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Case 5
                     ' Unlike the Name test, this Description test is case-sensitive.
                     If MySL.Name.ToLower.Contains("mudstone") Or MySL.RockExactType = 3 Or MySL.Description.Contains("mudstone") Then
-                        S = Soil_EST_E_Mudstone(nn1, Project3D.GeneralInfo.UnitSystem)
+                        S = MODsoils.Soil_EST_E_Mudstone(nn1, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                     End If
 
             End Select
@@ -1287,18 +1287,18 @@ L0:
             Select Case MySoilType
                 Case 0 '1-sided friction
                     Dim Evariance = 0.35
-                    E1 = Soil_EST_E_RandolphNSPT(nn1, Evariance, Project3D.GeneralInfo.UnitSystem)
-                    Dim E2 As Double = Soil_EST_E_DApollonia1970(nn1, Project3D.GeneralInfo.UnitSystem)
+                    E1 = MODsoils.Soil_EST_E_RandolphNSPT(nn1, Evariance, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
+                    Dim E2 As Double = MODsoils.Soil_EST_E_DApollonia1970(nn1, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                     S = Math.Min(E1, E2)
                 Case 3 'Gravel 
-                    S = Soil_EST_E_BowlesSandGravel2(nn1, Project3D.GeneralInfo.UnitSystem)
+                    S = MODsoils.Soil_EST_E_BowlesSandGravel2(nn1, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Case 2 'Sandy Silt
-                    S = Soil_EST_E_BowlesSiltySand(nn1, Project3D.GeneralInfo.UnitSystem)
+                    S = MODsoils.Soil_EST_E_BowlesSiltySand(nn1, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Case 4
-                    S = Soil_EST_E_BowlesSandGravel1(nn1, Project3D.GeneralInfo.UnitSystem)
+                    S = MODsoils.Soil_EST_E_BowlesSandGravel1(nn1, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Case 1 '2-sided friction
                     Dim Evariance = 0.4
-                    S = Soil_EST_E_RandolphNSPT(nn1, Evariance, Project3D.GeneralInfo.UnitSystem)
+                    S = MODsoils.Soil_EST_E_RandolphNSPT(nn1, Evariance, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
                 Case 5
             End Select
             Return S
@@ -1314,21 +1314,21 @@ L0:
 
                 Case 0 '1-sided friction
 
-                    MySL.kReese = Estimate_KreeseFromFrictionAngle(MySL.FR, 0, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0, MyU)
 
                 Case 3 'Gravel 
 
-                    MySL.kReese = Estimate_KreeseFromFrictionAngle(MySL.FR, 0, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0, MyU)
 
                 Case 2 'Sandy Silt
-                    MySL.kReese = Estimate_KreeseFromFrictionAngle(MySL.FR, 0, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0, MyU)
 
                 Case 4
-                    MySL.kReese = Estimate_KreeseFromFrictionAngle(MySL.FR, 0, MyU)
+                    MySL.kReese = MODsoils.Estimate_KreeseFromFrictionAngle(MySL.FR, 0, MyU)
 
                 Case 1 '2-sided friction
                     'in cohesive soils Reese eqn. has no effect (top 3 diameters)-so no need to estimate - all we need is e50
-                    MySL.e50 = Estimate_e50_FromSu(MySL.Su, MyU)
+                    MySL.e50 = MODsoils.Estimate_e50_FromSu(MySL.Su, MyU)
 
                 Case 5
             End Select
@@ -1365,19 +1365,19 @@ L0:
             N60 = Temp
             Dim MyMaxSVE As Double = 7.5
 
-            If GeneralInfo.UnitSystem > 1 Then
+            If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then
                 MyMaxSVE *= 0.3048
             End If
             Dim MysvE1 As Double = MySVEinitial
 
             ' Stress is floored at unit weight times the depth 7.5, which is converted by 0.3048
             ' outside unit system 1.
-            MySVEinitial = Math.Max(MySVEinitial, MySL.gd * GeneralInfo.ConvG * MyMaxSVE)
+            MySVEinitial = Math.Max(MySVEinitial, MySL.gd * MOD_3D_Project.GeneralInfo.ConvG * MyMaxSVE)
 
             'here we use initial effective overburden stress for estimating OCR
-            OCR = Estimate_OCR_FrictionalSoils_Mayne_SPT(N60, MySL, MySVEinitial, Project3D.GeneralInfo)
+            OCR = MODsoils.Estimate_OCR_FrictionalSoils_Mayne_SPT(N60, MySL, MySVEinitial, MOD_3D_Project.Project3D.GeneralInfo)
 
-            N60 = SPT_N1_60(MySL, N60, MySVEinitial, Project3D.GeneralInfo)
+            N60 = MODsoils.SPT_N1_60(MySL, N60, MySVEinitial, MOD_3D_Project.Project3D.GeneralInfo)
 
             'here multiply by OCR * SVEcurrent/SVEinitial
             If MySVEcurrent <> MysvE1 Then

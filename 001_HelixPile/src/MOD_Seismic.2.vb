@@ -5,7 +5,7 @@ Partial Module MOD_Seismic
             Dim h As Integer = MyW.Nd
             Dim nSupL As Integer = MyW.RES.Nd
             Dim nSupR As Integer = nSupL
-            Dim iAtELTOP As Integer = MyW.Find_iAtEL(Y_Surface(MyW.RES.x, ST))
+            Dim iAtELTOP As Integer = MyW.Find_iAtEL(ModMain.Y_Surface(MyW.RES.x, ST))
             Dim ELtop As Double
             Dim nTOP As Integer = CInt(ELtop = MyW.RES.Top - MyW.RES.L)
             Dim nSeg As Integer = MyW.RES.Nd
@@ -40,8 +40,8 @@ Partial Module MOD_Seismic
             Dim PhiFifty As Double
             Dim sigHAE As Double
             Dim YAE As Double
-            Dim gwL As Double = Y_water(MyN, ST.Water, MyW.RES.x, MyW.RES.x)
-            Dim gwR As Double = Y_water(MyN, ST.Water, MyW.RES.x + MyW.RES.W, MyW.RES.x + MyW.RES.W)
+            Dim gwL As Double = MODwater.Y_water(MyN, ST.Water, MyW.RES.x, MyW.RES.x)
+            Dim gwR As Double = MODwater.Y_water(MyN, ST.Water, MyW.RES.x + MyW.RES.W, MyW.RES.x + MyW.RES.W)
             Dim dKAE As Double
             Dim UAE As Double
             Dim a As Integer
@@ -55,7 +55,7 @@ Partial Module MOD_Seismic
             PhiFifty = 1.0#
             Kefwat = 1.0#
             If DR_SIDE = -1 Then
-                WSLeft = Y_Surface(MyW.RES.x, ST)
+                WSLeft = ModMain.Y_Surface(MyW.RES.x, ST)
                 If WSLeft < gwL Then
                     sigPAE = (gwL - WSLeft) * GWT.g * MyI.ConvG 'in kPA
                 End If
@@ -136,7 +136,7 @@ Partial Module MOD_Seismic
                 Next i
             Else
                 'calculate water pressure
-                WSRight = Y_Surface(MyW.RES.x + MyW.RES.W, ST)
+                WSRight = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
                 If WSRight < gwR Then
                     sigPAE = (gwR - WSRight) * GWT.g * MyI.ConvG 'in kPA
                 End If
@@ -316,8 +316,8 @@ EndSub:
 
             'calculate total vertical pressure, EX in Centerline method for Eq calculations:
             'recalculate intial stage (point on ground surface & coresponding aVTot for y-centerline SemiRigid distance:
-            WSLeft = Y_Surface(MyW.RES.x, ST)
-            WSRight = Y_Surface(MyW.RES.x + MyW.RES.W, ST)
+            WSLeft = ModMain.Y_Surface(MyW.RES.x, ST)
+            WSRight = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
 
             ' Any exception ends the method with MyW.EQI and EQJ partly written and nothing
             ' reported.

@@ -313,7 +313,7 @@ Partial Module MOD_Seismic
             ' 0, so zeros are written down the wall.
             If DR_SIDE = -1 Then
                 ' The left side reads the ground surface at the wall's x, the right side at x + W.
-                Zexc = Y_Surface(MyW.RES.x, ST)
+                Zexc = ModMain.Y_Surface(MyW.RES.x, ST)
                 itip = MyW.Find_iAtEL(Zexc)
 
                 ' A negative index from Find_iAtEL is raised to 0, so the block then starts at the
@@ -330,7 +330,7 @@ Partial Module MOD_Seismic
                 PI = Ti * Kh * Rigid_wall
                 U2 = Couple_WaterL
             ElseIf DR_SIDE = 1 Then
-                Zexc = Y_Surface(MyW.RES.x + MyW.RES.W, ST)
+                Zexc = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
                 itip = MyW.Find_iAtEL(Zexc)
                 Ti = MyW.SvTR(iBot, MyN) - MyW.SvTR(itip, MyN)
                 If OptRecordXML Then
@@ -525,7 +525,7 @@ Partial Module MOD_Seismic
 
                 ST.SurfaceL.GetUpperBound(0) 'unused
 
-                Ztop = Y_Surface(MyW.x(), ST)
+                Ztop = ModMain.Y_Surface(MyW.x(), ST)
                 itip = MyW.Find_iAtEL(Ztop)
 
                 itip = Math.Max(itip, 0)
@@ -543,7 +543,7 @@ Partial Module MOD_Seismic
             ElseIf DR_SIDE = 1 Then
                 'Vertical effective stress of soil at toe of the wall
 
-                Ztop = Y_Surface(MyW.x() + MyW.RES.W, ST)
+                Ztop = ModMain.Y_Surface(MyW.x() + MyW.RES.W, ST)
                 itip = MyW.Find_iAtEL(Ztop)
 
                 itip = Math.Max(itip, 0)

@@ -68,8 +68,8 @@ Partial Module MOD_Seismic
             Dim YsurfL As Double
             Dim YsurfR As Double
             ' Ground elevations at the left face (x) and the right face (x+W) of the wall.
-            YsurfL = (Y_Surface(MyW.RES.x, ST))
-            YsurfR = (Y_Surface(MyW.RES.x + MyW.RES.W, ST))
+            YsurfL = (ModMain.Y_Surface(MyW.RES.x, ST))
+            YsurfR = (ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST))
             'now calculating the surcharge pressure due to seismic loads applied in both left & right
             Select Case DR_SIDE
                 Case -1
@@ -169,7 +169,7 @@ Partial Module MOD_Seismic
             ' sample block.
             ABand_v = -1
             If DR_SIDE <= 0 Then
-                TempY_Surf = Y_Surface(MyW.x, ST)
+                TempY_Surf = ModMain.Y_Surface(MyW.x, ST)
                 For i = 0 To NumId
                     ' A negative SvL marks a node above ground. Such nodes get a zero increment on
                     ' both sides.
@@ -321,7 +321,7 @@ Partial Module MOD_Seismic
 
             Else
                 'this is the part for the right side
-                tempY_wall = Y_Surface(MyW.RES.x + MyW.RES.W, ST)
+                tempY_wall = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
                 ' When the right side drives, the I-spring results still go into PeqLDomain and
                 ' the J-spring results into PeqRDomain. The arrays therefore name spring sets, not
                 ' wall faces.
@@ -470,13 +470,13 @@ Partial Module MOD_Seismic
             Dim tmpRightGHlimit As Double
             BETA_USE = 1
             If DR_SIDE = -1 Then
-                PenetrationPoint = Y_Surface(MyW.RES.x, ST)
+                PenetrationPoint = ModMain.Y_Surface(MyW.RES.x, ST)
                 DummyDRside = MyW.Nd
                 tmpRightGHlimit = Hw1
                 DelH = MyW.RES.Top - MyW.RES.L
                 tmpLeftGHlimit = DelH
             ElseIf DR_SIDE = 1 Then
-                PenetrationPoint = Y_Surface(MyW.RES.x + MyW.RES.W, ST)
+                PenetrationPoint = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
                 DummyDRside = MyW.Nd
                 tmpRightGHlimit = Hw2
                 DelH = MyW.RES.Top - MyW.RES.L

@@ -257,7 +257,7 @@ gotTopRockC:
                         ' the derivation. PhiR_ok is read straight after this call as the
                         ' applicability result.
                         KaEL(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPLI(i).IsSubmerged(MyN), MyW.SPLI(i).gT(MyN), MyW.SPLI(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, False, MyXML)
-                        KaEL_coul(i) = Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True)
+                        KaEL_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True)
 
                         ' Only the first inapplicable node asks the user. Yes sets allowKaEError,
                         ' which silences every later prompt in this call on both ends and both
@@ -300,7 +300,7 @@ gotTopRockC:
                                 ' The returned values are discarded. This repeat only writes the
                                 ' derivation into the XML report.
                                 Dim dummy As Double = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPLI(i).IsSubmerged(MyN), MyW.SPLI(i).gT(MyN), MyW.SPLI(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, True, MyXML)
-                                dummy = Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True, MyXML)
+                                dummy = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True, MyXML)
 
                                 Dim MyExpression_Case1(4) As String
                                 MyExpression_Case1(0) = MyXML.Return_OneParameter(GREEK_Sigma, SoilStressUnits, "")
@@ -348,7 +348,7 @@ gotTopRockC:
                         If ST.UseWallFRA Then DRatio_i = ST.Return_ActiveWallFrictionDeltaRAD(FR_i)
 
                         KaER(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPLJ(i).IsSubmerged(MyN), MyW.SPLJ(i).gT(MyN), MyW.SPLJ(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, False, MyXML)
-                        KaER_coul(i) = Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True)
+                        KaER_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True)
 
                         If PhiR_ok = False And allowKaEError = False Then
                             MyMsg = "Mononobe equation is not applicable, in stage " & MyN
@@ -366,7 +366,7 @@ gotTopRockC:
                             If OptRecordXML Then
                                 MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.SPLI(i).SoilIndex(MyN)).Name)
                                 KaER(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPLJ(i).IsSubmerged(MyN), MyW.SPLJ(i).gT(MyN), MyW.SPLJ(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, True, MyXML)
-                                KaER_coul(i) = Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True, MyXML)
+                                KaER_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True, MyXML)
 
                                 Dim MyExpression_Case1(4) As String
                                 MyExpression_Case1(0) = MyXML.Return_OneParameter(GREEK_Sigma, SoilStressUnits, "")
@@ -428,7 +428,7 @@ gotTopRockC:
                         If ST.UseWallFRA Then DRatio_i = ST.Return_ActiveWallFrictionDeltaRAD(FR_i)
 
                         KaEL(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPRI(i).IsSubmerged(MyN), MyW.SPRI(i).gT(MyN), MyW.SPRI(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, False, MyXML)
-                        KaEL_coul(i) = Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True)
+                        KaEL_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True)
 
                         If PhiR_ok = False And allowKaEError = False Then
                             MyMsg = "Mononobe equation is not applicable, in stage " & MyN
@@ -460,7 +460,7 @@ gotTopRockC:
                             If OptRecordXML Then
                                 MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.SPLI(i).SoilIndex(MyN)).Name)
                                 KaEL(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPRI(i).IsSubmerged(MyN), MyW.SPRI(i).gT(MyN), MyW.SPRI(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, True, MyXML)
-                                KaEL_coul(i) = Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True, MyXML)
+                                KaEL_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True, MyXML)
 
                                 Dim MyExpression_Case1(4) As String
                                 MyExpression_Case1(0) = MyXML.Return_OneParameter(GREEK_Sigma, SoilStressUnits, "")
@@ -503,7 +503,7 @@ gotTopRockC:
                         If ST.UseWallFRA Then DRatio_i = ST.Return_ActiveWallFrictionDeltaRAD(FR_i)
 
                         KaER(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPRJ(i).IsSubmerged(MyN), MyW.SPRJ(i).gT(MyN), MyW.SPRJ(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, False, MyXML)
-                        KaER_coul(i) = Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True)
+                        KaER_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True)
 
                         If PhiR_ok = False And allowKaEError = False Then
                             MyMsg = "Mononobe equation is not applicable, in stage " & MyN
@@ -521,7 +521,7 @@ gotTopRockC:
                             If OptRecordXML Then
                                 MyXML.Add_SimpleText("Sample Mononobe-Okabe calculation at El. " & Round(MyW.RES.EL(i), 3) & ", soil type: " & Soils(MyW.SPLI(i).SoilIndex(MyN)).Name)
                                 KaER(i) = Mononobe_Kae_KramerEquation(Ax, Az, SoilIsEffectivelyPervious(i), MyW.SPRJ(i).IsSubmerged(MyN), MyW.SPRJ(i).gT(MyN), MyW.SPRJ(i).gD(MyN), gammaW, beta, FR_i, DRatio_i, AlphaSurface, True, True, PhiR_ok, True, MyXML)
-                                KaER_coul(i) = Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True, MyXML)
+                                KaER_coul(i) = MODsoils.Coulomb_Ka(FR_i, beta, AlphaSurface, DRatio_i, True, True, MyXML)
 
                                 Dim MyExpression_Case1(4) As String
                                 MyExpression_Case1(0) = MyXML.Return_OneParameter(GREEK_Sigma, SoilStressUnits, "")

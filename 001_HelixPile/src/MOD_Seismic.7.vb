@@ -220,8 +220,8 @@ Partial Module MOD_Seismic
             Dim nExc As Integer = iLR_
 
             iSUR = MyW.RES.iSUR(MyN)
-            Dim YsurL As Double = Y_Surface(MyW.RES.x, ST)
-            Dim YsurR As Double = Y_Surface(MyW.RES.x + MyW.RES.W, ST)
+            Dim YsurL As Double = ModMain.Y_Surface(MyW.RES.x, ST)
+            Dim YsurR As Double = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
 
             iLR_ = MyW.Nd
             Select Case DR_SIDE
@@ -320,7 +320,7 @@ Partial Module MOD_Seismic
             Else
 #Region "RIGHT SOIL"
                 '/ FIND WATER FORCE FROM GROUND WATER TABLE- point of the EQ application
-                Ysur = Y_Surface(MyW.x() + MyW.RES.W, ST)
+                Ysur = ModMain.Y_Surface(MyW.x() + MyW.RES.W, ST)
                 If (Ysur < alR) Then WL_EQ = (alR - Ysur) * GWT.g * MyI.ConvG
                 ' Starting at -1 makes any soil index of 0 or more differ at the first node.
                 totKEAA = -1
@@ -392,13 +392,13 @@ Partial Module MOD_Seismic
             Dim yRsurcharge As Double
             Dim iLRsurcharge As Integer
             If DR_SIDE = -1 Then '//RETAIN ON LEFT OF SECTION
-                YsurSide = Y_Surface(MyW.RES.x, ST)
+                YsurSide = ModMain.Y_Surface(MyW.RES.x, ST)
                 iLRsurcharge = MyW.Nd()
                 YwaterSide = alL
                 yLsurcharge = MyW.RES.Top - MyW.RES.L
                 yRsurcharge = yLsurcharge
             ElseIf DR_SIDE = 1 Then
-                YsurSide = Y_Surface(MyW.RES.x + MyW.RES.W, ST)
+                YsurSide = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
                 iLRsurcharge = MyW.Nd()
                 YwaterSide = alR
                 yLsurcharge = MyW.RES.Top - MyW.RES.L
@@ -461,7 +461,7 @@ Partial Module MOD_Seismic
                     Keae = 0
                 End If
                 'calculate Coulomb active earth pressure at AY
-                KeaeCoul = Coulomb_Ka(F, aWALL, aSUR, dX, True, True)
+                KeaeCoul = MODsoils.Coulomb_Ka(F, aWALL, aSUR, dX, True, True)
 
                 'CALCULATE COMPONENT CONTRIBUTED BY DISPLACEMENT THRESHHOLD5
                 Dim KeaeMK As Double = Math.Max(GZ1 * KeaeCoul - 2.0# * C * Math.Sqrt(KeaeCoul), 0.0)

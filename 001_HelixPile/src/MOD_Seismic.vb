@@ -170,9 +170,9 @@ Partial Module MOD_Seismic
                                 ' coefficient; it is converted to degrees for the record. DR_SIDE
                                 ' <= 0 asks for the surface on the first side.
                                 If DR_SIDE <= 0 Then
-                                    tempB = SingleStageSurfaceAlpha(Kae, ST, True)
+                                    tempB = ModMain.SingleStageSurfaceAlpha(Kae, ST, True)
                                 Else
-                                    tempB = SingleStageSurfaceAlpha(Kae, ST, False)
+                                    tempB = ModMain.SingleStageSurfaceAlpha(Kae, ST, False)
                                 End If
                                 If OptRecordXML Then
                                     Select Case ST.EQ_kFlag
@@ -220,9 +220,9 @@ Partial Module MOD_Seismic
                                 End If
                                 Dim tempB As Boolean
                                 If DR_SIDE <= 0 Then
-                                    tempB = SingleStageSurfaceAlpha(Kae, ST, True)
+                                    tempB = ModMain.SingleStageSurfaceAlpha(Kae, ST, True)
                                 Else
-                                    tempB = SingleStageSurfaceAlpha(Kae, ST, False)
+                                    tempB = ModMain.SingleStageSurfaceAlpha(Kae, ST, False)
                                 End If
                                 If tempB = False Then
                                     Kae = CType(Seismic_ReturnAverageKaAngle(MyN, ST, MyW, DR_SIDE), Double)
@@ -337,7 +337,7 @@ Partial Module MOD_Seismic
 
         Public Shared Function Seismic_ReturnAverageKaAngle(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage,
                                                  ByRef MyW As WallResults, ByVal DR_Side As Integer)
-            Dim TL As Double = Max(Abs(Y_Surface(MyW.DXmax, ST) - (MyW.RES.Top - MyW.RES.L)), 0.1)
+            Dim TL As Double = Max(Abs(ModMain.Y_Surface(MyW.DXmax, ST) - (MyW.RES.Top - MyW.RES.L)), 0.1)
             Dim MaximumHeight As Double = MyW.RES.Top
             Dim MaximumDepth As Double = MyW.RES.L
 
@@ -361,7 +361,7 @@ Partial Module MOD_Seismic
 
             ' DR_Side <= 0 reads the surface at X with R_Side True. Otherwise it reads at X + W
             ' with R_Side False.
-            Dim Kae As Object = SurfaceAngle_AtX(MyN, ST, R_Side, tempX)
+            Dim Kae As Object = ModMain.SurfaceAngle_AtX(MyN, ST, R_Side, tempX)
             Return (Kae)
         End Function
 

@@ -51,8 +51,8 @@ Partial Module MOD_Seismic
 
             Ytop = MyW.RES.Top
             LinearDEQ_a1 = MyW.RES.L
-            YwB = Y_water(MyN, ST.Water, MyW.RES.x)
-            YwT = Y_water(MyN, ST.Water, MyW.RES.x + MyW.RES.W)
+            YwB = MODwater.Y_water(MyN, ST.Water, MyW.RES.x)
+            YwT = MODwater.Y_water(MyN, ST.Water, MyW.RES.x + MyW.RES.W)
             ELB = MyW.RES.Top - MyW.RES.L
             ELT = ELB
             Nexc = MyW.Nd
@@ -70,8 +70,8 @@ Partial Module MOD_Seismic
             tempECHO = tempECHO & MySpaceS & "* " & tempText0 & vbNewLine
             tempECHO = tempECHO & MySpaceS & "* " & tempText1 & vbNewLine
 
-            Call Y_Surface(MyW.RES.x, ST)
-            Call Y_Surface(MyW.RES.x + MyW.RES.W, ST)
+            Call ModMain.Y_Surface(MyW.RES.x, ST)
+            Call ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
 
             Nd = MyW.Nd
             ' Both arrays run over nodes 0..MyW.Nd, with node Nd at the wall bottom. PEQ_A(j) is
@@ -93,7 +93,7 @@ Partial Module MOD_Seismic
 
             If DR_SIDE <= 0 Then
                 NexcUpper = ST.SurfaceL.GetUpperBound(0)
-                Ztop_Free = Y_Surface(MyW.RES.x, ST)
+                Ztop_Free = ModMain.Y_Surface(MyW.RES.x, ST)
                 ' The index is clamped to 0 so that a negative result from Find_iAtEL never
                 ' indexes the stress or elevation arrays.
                 iEL0 = MyW.Find_iAtEL(Ztop_Free)
@@ -118,7 +118,7 @@ Partial Module MOD_Seismic
                 End If
             ElseIf DR_SIDE = 1 Then
                 NexcUpper = 0
-                Ztop_Free = Y_Surface(MyW.RES.x + MyW.RES.W, ST)
+                Ztop_Free = ModMain.Y_Surface(MyW.RES.x + MyW.RES.W, ST)
                 iEL0 = MyW.Find_iAtEL(Ztop_Free)
                 iEL0 = Math.Max(iEL0, 0)
                 SV1 = MyW.SvR(Nd, MyN) - MyW.SvR(iEL0, MyN)
@@ -183,7 +183,7 @@ Partial Module MOD_Seismic
                 For j = 0 To Nd
                     ' Nodes above the ground surface on this face carry no seismic pressure.
                     If MyW.RES.EL(j) <= Ztop_Free Then
-                        MYK = SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(j), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
+                        MYK = ModMain.SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(j), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
 
                         ' Kx is compared in project units after the conversion above. A value
                         ' exactly at the limit counts as pervious.
@@ -227,7 +227,7 @@ Partial Module MOD_Seismic
                 For j = 0 To Nd
                     If MyW.RES.EL(j) <= Ztop_Free Then
                         ' Soil is sampled on the right face at the node elevation.
-                        MYK = SoilAt_XYZ(MyN, MyW.x + MyW.RES.W, MyW.RES.EL(j), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
+                        MYK = ModMain.SoilAt_XYZ(MyN, MyW.x + MyW.RES.W, MyW.RES.EL(j), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
 
                         If MYK < MyIMPERVIOUS_Klimit Then
                             PosiveAUeq = DEQ_S1

@@ -152,7 +152,7 @@ Module MOD_SoilsFromDescriptionDetailed
                 s.Su *= 0.9 : s.PIindex = 25 : s.e50 = 0.02
             End If
 
-            s.FRcv = s.FR : s.FRpeak = s.FR : s.KoNC = Ko_nOCR(s, s.OCR)
+            s.FRcv = s.FR : s.FRpeak = s.FR : s.KoNC = MODsoils.Ko_nOCR(s, s.OCR)
         End Sub
 
         Private Shared Sub SetGravelPropertiesFromDataset(ByRef s As Soil, ByVal desc As String)

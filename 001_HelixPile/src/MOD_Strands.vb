@@ -9,7 +9,7 @@ Module MOD_Strands
         ''' </summary>
         Public AeffectPercent As Double = 0.767
         Public Sub ModifyUnits(ByRef U As ModMain.UnitConversion, ByRef DoRound As Boolean)
-            Call ModifyUnits_Rebar(R, U, DoRound)
+            Call MOD_Concrete.ModifyUnits_Rebar(R, U, DoRound)
         End Sub
         ''' <summary>
         ''' Builds a temporary ProjectInformation whose only set field is UnitSystem, which is all

@@ -60,12 +60,12 @@ Module MOD_TexasDotPiles
                     MyXML.Add_SimpleEqual("c", "tx", "80", " for soils not clay/silt/sand")
             End Select
             MyXML.Add_SimpleEqual("N", "tx", Math.Round(Nval, 3), " Texas Cone bpf")
-            MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & GeneralInfo.UnitS)
+            MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & MOD_3D_Project.GeneralInfo.UnitS)
             ' Negative blow counts are floored at 0. Example: N = 40 in sand with up to 20% fines
             ' and conv = 2 gives 2 x 40 x 2 / 80 = 2.0.
             Dim ReturnVal As Double = 2 * Math.Max(Nval, 0) * Conv / a
             MyXML.Add_FractionTwoByOne("t", "f.ult.TexasCone", "", "2 N", "tx", "m", "TSF", "",
-                                       "c", "tx", "", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & "(2 factor converts to ultimate resistance)")
+                                       "c", "tx", "", Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & "(2 factor converts to ultimate resistance)")
             Return ReturnVal
         End Function
 
@@ -73,29 +73,29 @@ Module MOD_TexasDotPiles
             Dim ReturnVal As Double
             Dim inches As Double = InchesPer100BPF
             MyXML.Add_SimpleEqual("N", "tx.d", Math.Round(inches, 3), " inches per 100 blows from Texas Cone")
-            MyXML.Add_SimpleEqual("m", "tsf", conv, " conversion factor from TSF to " & GeneralInfo.UnitS)
+            MyXML.Add_SimpleEqual("m", "tsf", conv, " conversion factor from TSF to " & MOD_3D_Project.GeneralInfo.UnitS)
             If inches <= 2 Then
                 ReturnVal = 9.75 * conv
                 MyXML.Add_TwoParameterMultiply("t", "f.ult.TexasCone", "2 x 3.25 ", "", "m", "TSF",
-                                               Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (3 for ultimate value)")
+                                               Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (3 for ultimate value)")
             ElseIf inches >= 8 Then
                 ReturnVal = 2.55 * conv
                 MyXML.Add_TwoParameterMultiply("t", "f.ult.TexasCone", "2 x 0.85 ", "", "m", "TSF",
-                                               Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " for 8 inch/100 bpf or more (3 for ultimate value)")
+                                               Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " for 8 inch/100 bpf or more (3 for ultimate value)")
             Else
                 ' Example: 4 inches per 100 blows gives 18.0084 / 4^0.94, about 4.89 x conv; at 8
                 ' inches it gives about 2.55, the same as the upper plateau.
                 ReturnVal = 18.008399999999998 * inches ^ -0.94 * conv
                 MyXML.Add_ThreeParameterMerge("t", "f.ult.TexasCone", "2 x", "", "", "", "",
                                               "6.0028 m", "tsf", "", "", "N", "tx.d", "-0.94", "",
-                                              Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS)
+                                              Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
             End If
             Return ReturnVal
         End Function
 
         Public Shared Function PointBearing(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
             Dim maxskin As Double = Conv * 2
-            MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & GeneralInfo.UnitS)
+            MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & MOD_3D_Project.GeneralInfo.UnitS)
             ' Exactly 100 bpf takes the penetration branch here (1200 / 100 = 12 inches), while
             ' SideShearULT keeps 100 on the chart branch.
             If Nval < 100 Then
@@ -140,7 +140,7 @@ Module MOD_TexasDotPiles
             ' about 10.75.
             Dim ReturnVal As Double = 2 * Math.Max(Nval, 0) / a * Conv
             MyXML.Add_FractionTwoByOne("q", "point.ult.TexasCone", "", "2 N", "tx", "m", "TSF", "",
-                                            "c", "tx.b", "", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & "(2 factor converts to ultimate resistance)")
+                                            "c", "tx.b", "", Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & "(2 factor converts to ultimate resistance)")
             Return ReturnVal
         End Function
 
@@ -153,18 +153,18 @@ Module MOD_TexasDotPiles
             If inches <= 2 Then
                 ReturnVal = 62 * conv
                 MyXML.Add_TwoParameterMultiply("q", "point.ult.TexasCone", "2 x 31 ", "", "m", "TSF",
-                                               Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (2 for ultimate value)")
+                                               Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (2 for ultimate value)")
             ElseIf inches >= 8 Then
                 ReturnVal = 10 * conv
                 MyXML.Add_TwoParameterMultiply("q", "point.ult.TexasCone", "2 x 5 ", "", "m", "TSF",
-                                               Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " for 8 inch/100 bpf or more (2 for ultimate value)")
+                                               Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " for 8 inch/100 bpf or more (2 for ultimate value)")
             Else
                 ' Example: 4 inches gives 122.48 / 4^1.001, about 30.6 x conv; 122.48 is 2 x
                 ' 61.24, the coefficient written to the report.
                 ReturnVal = 122.48 * inches ^ -1.001 * conv
                 MyXML.Add_ThreeParameterMerge("q", "point.ult.TexasCone", "2 x", "", "", "", "",
                                               "61.24 m", "tsf", "", "", "N", "tx.d", "-1.001", "",
-                                              Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS)
+                                              Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
             End If
             Return ReturnVal
         End Function
@@ -212,15 +212,15 @@ Module MOD_TexasDotPiles
             Dim ReturnVal As Double
             Dim inches As Double = InchesPer100BPF
             MyXML.Add_SimpleEqual("N", "tx.d", Math.Round(inches, 3), " inches per 100 blows from Texas Cone")
-            MyXML.Add_SimpleEqual("m", "tsf", conv, " conversion factor from TSF to " & GeneralInfo.UnitS)
+            MyXML.Add_SimpleEqual("m", "tsf", conv, " conversion factor from TSF to " & MOD_3D_Project.GeneralInfo.UnitS)
             If inches <= 2 Then
                 ReturnVal = 10.5 * conv
                 MyXML.Add_TwoParameterMultiply("t", "f.ult.Salman.Limestone", "3 x 3.5 ", "", "m", "TSF",
-                                               Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (3 for ultimate value)")
+                                               Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (3 for ultimate value)")
             ElseIf inches >= 8 Then
                 ReturnVal = 2.55 * conv
                 MyXML.Add_TwoParameterMultiply("t", "f.ult.Salman.Limestone", "3 x 0.85 ", "", "m", "TSF",
-                                               Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " for 8 inch/100 bpf or more (3 for ultimate value)")
+                                               Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " for 8 inch/100 bpf or more (3 for ultimate value)")
             Else
                 ' At 2 inches this gives about 10.5 x conv and at 8 inches about 2.56 x conv, so
                 ' it meets both plateaus; 21.2889 is 3 x 7.0963, the coefficient written to the
@@ -228,7 +228,7 @@ Module MOD_TexasDotPiles
                 ReturnVal = 21.2889 * inches ^ -1.019 * conv
                 MyXML.Add_ThreeParameterMerge("t", "f.ult.Salman.Limestone", "3 x", "", "", "", "",
                                               "7.0963 m", "tsf", "", "", "N", "tx.d", "-1.019", "",
-                                              Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS)
+                                              Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
             End If
             Return ReturnVal
         End Function
@@ -236,20 +236,20 @@ Module MOD_TexasDotPiles
             Dim ReturnVal As Double
             Dim inches As Double = InchesPer100BPF
             MyXML.Add_SimpleEqual("N", "tx.d", Math.Round(inches, 3), " inches per 100 blows from Texas Cone")
-            MyXML.Add_SimpleEqual("m", "tsf", conv, " conversion factor from TSF to " & GeneralInfo.UnitS)
+            MyXML.Add_SimpleEqual("m", "tsf", conv, " conversion factor from TSF to " & MOD_3D_Project.GeneralInfo.UnitS)
             If inches <= 2 Then
                 ReturnVal = 13.049999999999999 * conv
                 MyXML.Add_TwoParameterMultiply("t", "f.ult.Salman.Sandstone", "3 x 4.35 ", "", "m", "TSF",
-                                               Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (3 for ultimate value)")
+                                               Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (3 for ultimate value)")
             ElseIf inches >= 8 Then
                 ReturnVal = 2.55 * conv
                 MyXML.Add_TwoParameterMultiply("t", "f.ult.Salman.Sandstone", "3 x 0.85 ", "", "m", "TSF",
-                                               Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " for 8 inch/100 bpf or more (3 for ultimate value)")
+                                               Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " for 8 inch/100 bpf or more (3 for ultimate value)")
             Else
                 ReturnVal = 29.493299999999998 * inches ^ -1.151 * conv
                 MyXML.Add_ThreeParameterMerge("t", "f.ult.Salman.Sandstone", "3 x", "", "", "", "",
                                               "9.8311 m", "tsf", "", "", "N", "tx.d", "-1.151", "",
-                                              Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS)
+                                              Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
             End If
             Return ReturnVal
         End Function
@@ -258,15 +258,15 @@ Module MOD_TexasDotPiles
             Dim ReturnVal As Double
             Dim inches As Double = InchesPer100BPF
             MyXML.Add_SimpleEqual("N", "tx.d", Math.Round(inches, 3), " inches per 100 blows from Texas Cone")
-            MyXML.Add_SimpleEqual("m", "tsf", conv, " conversion factor from TSF to " & GeneralInfo.UnitS)
+            MyXML.Add_SimpleEqual("m", "tsf", conv, " conversion factor from TSF to " & MOD_3D_Project.GeneralInfo.UnitS)
             If inches <= 2 Then
                 ReturnVal = 3.1500000000000004 * conv
                 MyXML.Add_TwoParameterMultiply("t", "f.ult.Salman.HardShale", "3 x 4.2 ", "", "m", "TSF",
-                                               Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (3 for ultimate value)")
+                                               Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (3 for ultimate value)")
             ElseIf inches >= 8 Then
                 ReturnVal = 1.7999999999999998 * conv
                 MyXML.Add_TwoParameterMultiply("t", "f.ult.Salman.HardShale", "3 x 0.6 ", "", "m", "TSF",
-                                               Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " for 8 inch/100 bpf or more (3 for ultimate value)")
+                                               Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " for 8 inch/100 bpf or more (3 for ultimate value)")
             Else
                 ' The end points are the two plateau values, so the three branches meet at 2 and 8
                 ' inches.
@@ -275,7 +275,7 @@ Module MOD_TexasDotPiles
                 Dim x2 As Double = 8
                 Dim y2 As Double = 1.7999999999999998 * conv
                 ReturnVal = Mod_Math.Find_VALinBetweenX(inches, x1, y1, x2, y2)
-                MyXML.Add_SimpleEqual("t", "f.ult.Salman.HardShale", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " linear interpolation between 2 and 8 inch/100 bpf or more (3 for ultimate value)")
+                MyXML.Add_SimpleEqual("t", "f.ult.Salman.HardShale", Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " linear interpolation between 2 and 8 inch/100 bpf or more (3 for ultimate value)")
             End If
             Return ReturnVal
         End Function
@@ -284,7 +284,7 @@ Module MOD_TexasDotPiles
             Dim ReturnVal As Double
             ' 1.8 = 3 x 0.6 for every penetration, so no cone reading is needed.
             ReturnVal = 1.7999999999999998 * conv
-            MyXML.Add_SimpleEqual("t", "f.ult.Salman.WeatheredShale", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " independent of TXcone value")
+            MyXML.Add_SimpleEqual("t", "f.ult.Salman.WeatheredShale", Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " independent of TXcone value")
             Return ReturnVal
         End Function
         Public Shared Function SideShearHighNvals_Shale(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result,
@@ -307,7 +307,7 @@ Module MOD_TexasDotPiles
             Else
                 ReturnVal = Mod_Math.Find_VALinBetweenX(TestRQD, 0, Weval, 100, Hval)
             End If
-            MyXML.Add_SimpleEqual("t", "f.ult.Salman.Shale", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS)
+            MyXML.Add_SimpleEqual("t", "f.ult.Salman.Shale", Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
             Return ReturnVal
         End Function
 
@@ -327,7 +327,7 @@ Module MOD_TexasDotPiles
                     End If
                     Dim testRQD As Double = Math.Max(MyRQD, 0)
                     Dim ReturnVal As Double = Mod_Math.Find_VALinBetweenX(testRQD, 0, WeVal, 100, HardValue)
-                    MyXML.Add_SimpleEqual("t", "f.ult.Salman.Shale", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " interpolated based on RQD")
+                    MyXML.Add_SimpleEqual("t", "f.ult.Salman.Shale", Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " interpolated based on RQD")
                     Return ReturnVal
                 Case 7 'sandstone
                     Return PointBearingHighNvals_Sandstone(InchesPer100BPF, conv, MyXML)
@@ -343,7 +343,7 @@ Module MOD_TexasDotPiles
             If inches <= 2 Then
                 ReturnVal = 100 * conv
                 MyXML.Add_TwoParameterMultiply("q", "point.ult.Salman.Sandtone", "2 x 50 ", "", "m", "TSF",
-                                               Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (2 for ultimate value)")
+                                               Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (2 for ultimate value)")
             ElseIf inches >= 8 Then
                 ReturnVal = 10 * conv
                 ' The table spans 8 to 12 inches, which covers every input from
@@ -359,7 +359,7 @@ Module MOD_TexasDotPiles
                 Dim exact As Integer = 0
                 Mod_Math.Find_VALatX(Xes, YessksfperSI, inches, ReturnVal, exact)
                 ReturnVal = ReturnVal * conv
-                MyXML.Add_SimpleEqual("q", "point.ult.Salman.Shale.Sandstone", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " interpolated")
+                MyXML.Add_SimpleEqual("q", "point.ult.Salman.Shale.Sandstone", Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " interpolated")
             Else
                 ReturnVal = 252.66 * inches ^ -1.312 * conv
                 ' Near 2 inches the power law exceeds the plateau (252.66 / 2^1.312 is about
@@ -368,7 +368,7 @@ Module MOD_TexasDotPiles
                 ReturnVal = Math.Min(ReturnVal, 100 * conv)
                 MyXML.Add_ThreeParameterMerge("q", "point.ult.Salman.Sandstone", "2 x", "", "", "", "",
                                               "126.33 m", "tsf", "", "", "N", "tx.d", "-1.312", "",
-                                              Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS)
+                                              Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
             End If
             Return ReturnVal
         End Function
@@ -378,7 +378,7 @@ Module MOD_TexasDotPiles
             If inches <= 2 Then
                 Dim ReturnVal As Double = 45.3 * conv
                 MyXML.Add_TwoParameterMultiply("q", "point.ult.Salman.HardShale", "2 x 22.65 ", "", "m", "TSF",
-                                               Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (2 for ultimate value)")
+                                               Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " for 2 inch/100 bpf of less (2 for ultimate value)")
                 Return ReturnVal
             ElseIf inches >= 8 Then
                 Dim ReturnVal As Double = 10 * conv
@@ -395,7 +395,7 @@ Module MOD_TexasDotPiles
                 Dim exact As Integer = 0
                 Mod_Math.Find_VALatX(Xes, YessksfperSI, inches, ReturnVal, exact)
                 ReturnVal = ReturnVal * conv
-                MyXML.Add_SimpleEqual("q", "point.ult.Salman.Shale.Sandstone", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " interpolated")
+                MyXML.Add_SimpleEqual("q", "point.ult.Salman.Shale.Sandstone", Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " interpolated")
                 Return ReturnVal
             Else
                 Dim Xes(7) As Double 'inches per 100 blow
@@ -422,7 +422,7 @@ Module MOD_TexasDotPiles
                 ' The table holds half values: 22.65 at 2 inches doubled is 45.3, the same as the
                 ' plateau for 2 inches or less.
                 ReturnVal = ReturnVal * 2 * conv
-                MyXML.Add_SimpleEqual("q", "point.ult.Salman.Shale.Sandstone", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " interpolated")
+                MyXML.Add_SimpleEqual("q", "point.ult.Salman.Shale.Sandstone", Math.Round(ReturnVal, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " interpolated")
                 Return ReturnVal
             End If
         End Function
@@ -431,14 +431,14 @@ Module MOD_TexasDotPiles
             ' 5.4 = 9 x 0.6; the x 2 in the report text comes from conv, which the callers in this
             ' class pass as twice the unit factor.
             Dim ReturnVal As Double = 5.3999999999999995 * conv
-            MyXML.Add_SimpleEqual("q", "point.ult.ShaleWeathered", "Nc x c x FS = 9 x 0.6 ksf x 2", Project3D.GeneralInfo.UnitS & " conservative estimate")
+            MyXML.Add_SimpleEqual("q", "point.ult.ShaleWeathered", "Nc x c x FS = 9 x 0.6 ksf x 2", MOD_3D_Project.Project3D.GeneralInfo.UnitS & " conservative estimate")
             Return ReturnVal
         End Function
 
         Public Shared Function PointBearingSalman(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result,
                                             ByRef MyRQD As Double, ByVal ForceHardShale As Boolean) As Double
             Dim maxskin As Double = Conv * 2
-            MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & GeneralInfo.UnitS)
+            MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & MOD_3D_Project.GeneralInfo.UnitS)
             If Nval < 100 Then
                 Return PointBearingNsmaller100(s, Nval, maxskin, MyXML)
             Else
@@ -485,7 +485,7 @@ Module MOD_TexasDotPiles
         Public Shared Function PointBearingSalman2024(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result,
                                ByRef MyRQD As Double, ByRef REC As Double, ByVal ForceSoilQu As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByVal DontLimitTCP As Boolean) As Double
             Dim maxskin As Double = Conv * 2
-            MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & GeneralInfo.UnitS)
+            MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & MOD_3D_Project.GeneralInfo.UnitS)
             If Nval < 100 Then
                 Return PointBearingNsmaller100(s, Nval, maxskin, MyXML)
             Else

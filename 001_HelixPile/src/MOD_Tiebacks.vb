@@ -109,16 +109,16 @@ Module MOD_Tiebacks
                 .Nstrands = 4 + i
                 ' 0.283 × 4 = 1.13 for the first tieback and 0.283 × 6 = 1.70 for the third.
                 .Afree = Math.Round(.Astrand * .Nstrands, 2)
-                .Efree = RebarSteel(RebarSteel.GetUpperBound(0)).E
+                .Efree = ModMain.RebarSteel(ModMain.RebarSteel.GetUpperBound(0)).E
                 .FSgeo = 1.5
                 .FmaxGEO = 0.0#
                 .FallGEO = 0.0#
-                .Efix = Concrete(Concrete.GetUpperBound(0)).E
-                .Fy = RebarSteel(RebarSteel.GetUpperBound(0)).Ft(0)
-                .Fc = Concrete(Concrete.GetUpperBound(0)).Fc
+                .Efix = ModMain.Concrete(ModMain.Concrete.GetUpperBound(0)).E
+                .Fy = ModMain.RebarSteel(ModMain.RebarSteel.GetUpperBound(0)).Ft(0)
+                .Fc = ModMain.Concrete(ModMain.Concrete.GetUpperBound(0)).Fc
                 ' AllSTR must be set before Fall, which reads it.
-                .AllSTR = SteelCodes(Project3D.DesignSections(0).MySupportSteelCodeALL).Rtb
-                .Fmax = Math.Round(.TiebackFmax(MyI, SteelCodes(Project3D.DesignSections(0).MySupportSteelCodeULT).Rtb), 2)
+                .AllSTR = SteelCodes(MOD_3D_Project.Project3D.DesignSections(0).MySupportSteelCodeALL).Rtb
+                .Fmax = Math.Round(.TiebackFmax(MyI, SteelCodes(MOD_3D_Project.Project3D.DesignSections(0).MySupportSteelCodeULT).Rtb), 2)
                 .Fall = Math.Round(.TiebackFmax(MyI, .AllSTR), 2)
 
                 .Pressure = 10.0#
@@ -132,8 +132,8 @@ Module MOD_Tiebacks
                 .Clim2 = 2.0#
                 .aC1 = 0.8
                 .aC2 = 0.5
-                .ConcMatIndex = Concrete.GetUpperBound(0)
-                .RebarMatIndex = RebarSteel.GetUpperBound(0)
+                .ConcMatIndex = ModMain.Concrete.GetUpperBound(0)
+                .RebarMatIndex = ModMain.RebarSteel.GetUpperBound(0)
 
                 .UseWire = True
 
@@ -241,17 +241,17 @@ Module MOD_Tiebacks
             Nstrands = 4.0#
             ' Afree = Astrand × Nstrands; 0.283 × 4 = 1.13.
             Afree = Math.Round(Astrand * Nstrands, 2)
-            Efree = RebarSteel(RebarSteel.GetUpperBound(0)).E
+            Efree = ModMain.RebarSteel(ModMain.RebarSteel.GetUpperBound(0)).E
             FSgeo = 1.5
             FmaxGEO = 0.0#
             FallGEO = 0.0#
-            Efix = Concrete(Concrete.GetUpperBound(0)).E
-            Fy = RebarSteel(RebarSteel.GetUpperBound(0)).Ft(0)
-            Fc = Concrete(Concrete.GetUpperBound(0)).Fc
-            AllSTR = SteelCodes(Project3D.DesignSections(0).MySupportSteelCodeALL).Rtb
+            Efix = ModMain.Concrete(ModMain.Concrete.GetUpperBound(0)).E
+            Fy = ModMain.RebarSteel(ModMain.RebarSteel.GetUpperBound(0)).Ft(0)
+            Fc = ModMain.Concrete(ModMain.Concrete.GetUpperBound(0)).Fc
+            AllSTR = SteelCodes(MOD_3D_Project.Project3D.DesignSections(0).MySupportSteelCodeALL).Rtb
             ' Fmax uses the ultimate code's Rtb and Fall the allowable one; both need Afree and
             ' Fy, which are set above.
-            Fmax = Math.Round(TiebackFmax(MyI, SteelCodes(Project3D.DesignSections(0).MySupportSteelCodeULT).Rtb), 2)
+            Fmax = Math.Round(TiebackFmax(MyI, SteelCodes(MOD_3D_Project.Project3D.DesignSections(0).MySupportSteelCodeULT).Rtb), 2)
             Fall = Math.Round(TiebackFmax(MyI, AllSTR), 2)
             Pressure = 10.0#
             IsPressured = False
@@ -263,8 +263,8 @@ Module MOD_Tiebacks
             Clim2 = 2.0#
             aC1 = 0.8
             aC2 = 0.5
-            ConcMatIndex = Concrete.GetUpperBound(0)
-            RebarMatIndex = RebarSteel.GetUpperBound(0)
+            ConcMatIndex = ModMain.Concrete.GetUpperBound(0)
+            RebarMatIndex = ModMain.RebarSteel.GetUpperBound(0)
             UseWire = True
         End Sub
         ''' <summary>
@@ -304,9 +304,9 @@ Module MOD_Tiebacks
                     ' = 2 gives 0.56; c = 0.2 would give 5.6 and is cut to 3.0.
                     If c > 0.0# Then
                         Dim numerator As Double = 1.12 'Developed for 402 triaxial data with c< 200 psf
-                        If GeneralInfo().UnitSystem = 2 Then numerator = 56.2
+                        If MOD_3D_Project.GeneralInfo().UnitSystem = 2 Then numerator = 56.2
 
-                        If GeneralInfo().UnitSystem > 2 Then numerator = 56.2 * UnitConvert(1).S / UnitConvert(GeneralInfo().UnitSystem - 1).S
+                        If MOD_3D_Project.GeneralInfo().UnitSystem > 2 Then numerator = 56.2 * UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
                         Cadh = numerator / c
                         Cadh = Math.Min(Cadh, 3.0#)
                         Cadh = Math.Max(Cadh, 0.25)
@@ -317,15 +317,15 @@ Module MOD_Tiebacks
 
                 Case Tieback.Adhesion_Mode_FHWA_GEC8_CFA
                     Dim FHWA_CFA As New FHWA_CFA_Methods
-                    Cadh = FHWA_CFA.FHWA_adhesion_alpha(c, Project3D.GeneralInfo)
+                    Cadh = FHWA_CFA.FHWA_adhesion_alpha(c, MOD_3D_Project.Project3D.GeneralInfo)
 
                 Case Tieback.Adhesion_Mode_FHWA_GEC10_DRILLED
                     Dim FHWA_DRI As New FHWA_DRILLED_PILE_METHODS
-                    Cadh = FHWA_DRI.FHWA_adhesion_alpha(c, Project3D.GeneralInfo)
+                    Cadh = FHWA_DRI.FHWA_adhesion_alpha(c, MOD_3D_Project.Project3D.GeneralInfo)
 
                 Case Tieback.Adhesion_Mode_FHWA_1999_DrilledPiles
                     Dim FHWA_DRI As New FHWA_DRILLED_PILE_METHODS
-                    Cadh = FHWA_DRI.FHWA_adhesion_alpha(c, Project3D.GeneralInfo)
+                    Cadh = FHWA_DRI.FHWA_adhesion_alpha(c, MOD_3D_Project.Project3D.GeneralInfo)
 
 
                 Case Tieback.Adhesion_Mode_Randolph_Murphy_Driven_1985
@@ -381,10 +381,10 @@ Module MOD_Tiebacks
                     Dim C3 As Double = 200.0#
                     ' The limits are given in unit-system 2 stress and rescaled for every other
                     ' system.
-                    If GeneralInfo().UnitSystem <> 2 Then
-                        C1 *= UnitConvert(1).S / UnitConvert(GeneralInfo().UnitSystem - 1).S
-                        C2 *= UnitConvert(1).S / UnitConvert(GeneralInfo().UnitSystem - 1).S
-                        C3 *= UnitConvert(1).S / UnitConvert(GeneralInfo().UnitSystem - 1).S
+                    If MOD_3D_Project.GeneralInfo().UnitSystem <> 2 Then
+                        C1 *= UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
+                        C2 *= UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
+                        C3 *= UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
                     End If
 
                     ' The factor falls from 1.1 at c = 0 to 0.8 at C1, then from 0.8 to 0.68 at
@@ -423,7 +423,7 @@ Module MOD_Tiebacks
 
                 Case Tieback.Adhesion_Mode_Oneil_Reise_Drilled_1987 'Drilled'
                     Dim atm As Double = 100.0#
-                    If GeneralInfo().UnitSystem <> 1 Then atm *= UnitConvert(1).S / UnitConvert(GeneralInfo().UnitSystem - 1).S
+                    If MOD_3D_Project.GeneralInfo().UnitSystem <> 1 Then atm *= UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
                     Dim qu_by_pa = c / atm
                     ' 0.55 up to c/atm = 1.5, linear to 0.45 at 2.5, then 0.45; c/atm = 2 gives
                     ' 0.50.
@@ -438,9 +438,9 @@ Module MOD_Tiebacks
                     '(qU/pa - 0.5)/1.5 ' 0.5<= (qU/pa) <2.0
                     Dim pa1 = 0.5
                     Dim pa2 = 1.5
-                    If GeneralInfo().UnitSystem <> 1 Then
-                        pa1 *= UnitConvert(0).S / UnitConvert(GeneralInfo().UnitSystem - 1).S
-                        pa2 *= UnitConvert(0).S / UnitConvert(GeneralInfo().UnitSystem - 1).S
+                    If MOD_3D_Project.GeneralInfo().UnitSystem <> 1 Then
+                        pa1 *= UnitConvert(0).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
+                        pa2 *= UnitConvert(0).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
                     End If
 
                     ' Linear from 1.0 at c = pa1 to 0.5 at c = pa2, clamped to that range; c
@@ -452,9 +452,9 @@ Module MOD_Tiebacks
 
                     Dim cohesion As Double = c
                     ' In unit system 1, cohesion is multiplied by 1000 before the curve lookup.
-                    If GeneralInfo().UnitSystem = 1 Then cohesion = cohesion * 1000.0#
+                    If MOD_3D_Project.GeneralInfo().UnitSystem = 1 Then cohesion = cohesion * 1000.0#
 
-                    Cadh = PileAnalysisCalculator.IS2911_GetAdhesionFactorCurve(cohesion, GeneralInfo())
+                    Cadh = PileAnalysisCalculator.IS2911_GetAdhesionFactorCurve(cohesion, MOD_3D_Project.GeneralInfo())
 
                 Case Else
 
@@ -485,7 +485,7 @@ Module MOD_Tiebacks
 
                 Case Tieback.Adhesion_Mode_AASHTO_DrivenPiles
                     Dim AASHTO As New NorlundMethod
-                    Dim Beta_n As Double = AASHTO.Pile_Adhesion(c, Project3D.GeneralInfo, PILE_MAT, LbyD)
+                    Dim Beta_n As Double = AASHTO.Pile_Adhesion(c, MOD_3D_Project.Project3D.GeneralInfo, PILE_MAT, LbyD)
                     Cadh = Beta_n
                     ' Dividing by c turns the AASHTO result into a factor; with c ≤ 0 the raw
                     ' value is returned.
@@ -497,9 +497,9 @@ Module MOD_Tiebacks
                     ' otherwise the soil formula applies.
                     If MySL.SoilType = 4 And c > 0.0# And MySL.FR > 0.0# And MySL.RockQu > 0.0# And MySL.RQD >= 20.0# Then
                         Dim FHWA_DRI As New FHWA_DRILLED_PILE_METHODS
-                        Dim sigNP As Double = FHWA_DRI.FHWA_IGM_sigmaNByPa(MySL.RockQu, Project3D.GeneralInfo, MySL.FR, MySL.RQD, MySL.Rock_JointsOpen, 150.0#, MyDepth)
+                        Dim sigNP As Double = FHWA_DRI.FHWA_IGM_sigmaNByPa(MySL.RockQu, MOD_3D_Project.Project3D.GeneralInfo, MySL.FR, MySL.RQD, MySL.Rock_JointsOpen, 150.0#, MyDepth)
 
-                        Cadh = FHWA_DRI.FHWA_IGM_Alpha(MySL.RockQu, Project3D.GeneralInfo, MySL.WellGradedPercent, MySL.RQD, MySL.Rock_JointsOpen, sigNP)
+                        Cadh = FHWA_DRI.FHWA_IGM_Alpha(MySL.RockQu, MOD_3D_Project.Project3D.GeneralInfo, MySL.WellGradedPercent, MySL.RQD, MySL.Rock_JointsOpen, sigNP)
 
                         ' The IGM alpha is doubled before use.
                         Cadh *= 2.0#
@@ -520,9 +520,9 @@ Module MOD_Tiebacks
                         If c > 0.0# And MySL.FR > 0.0# And MySL.RockQu > 0.0# Then
 
                             Dim FHWA_DRI As New FHWA_DRILLED_PILE_METHODS
-                            Dim sigNP As Double = FHWA_DRI.FHWA_IGM_sigmaNByPa(MySL.RockQu, Project3D.GeneralInfo, MySL.FR, MySL.RQD, MySL.Rock_JointsOpen, 150.0#, MyDepth)
+                            Dim sigNP As Double = FHWA_DRI.FHWA_IGM_sigmaNByPa(MySL.RockQu, MOD_3D_Project.Project3D.GeneralInfo, MySL.FR, MySL.RQD, MySL.Rock_JointsOpen, 150.0#, MyDepth)
 
-                            Cadh = FHWA_DRI.FHWA_IGM_Alpha(MySL.RockQu, Project3D.GeneralInfo, MySL.WellGradedPercent, MySL.RQD, MySL.Rock_JointsOpen, sigNP)
+                            Cadh = FHWA_DRI.FHWA_IGM_Alpha(MySL.RockQu, MOD_3D_Project.Project3D.GeneralInfo, MySL.WellGradedPercent, MySL.RQD, MySL.Rock_JointsOpen, sigNP)
 
                             Cadh *= 2.0#
                         Else
@@ -539,9 +539,9 @@ Module MOD_Tiebacks
 
                 Case Tieback.ADhesion_Mode_IS2911
                     Dim cohesion As Double = c
-                    If GeneralInfo().UnitSystem = 1 Then cohesion = cohesion * 1000.0#
+                    If MOD_3D_Project.GeneralInfo().UnitSystem = 1 Then cohesion = cohesion * 1000.0#
 
-                    Cadh = PileAnalysisCalculator.IS2911_GetAdhesionFactorCurve(cohesion, GeneralInfo())
+                    Cadh = PileAnalysisCalculator.IS2911_GetAdhesionFactorCurve(cohesion, MOD_3D_Project.GeneralInfo())
 
 
                 Case Else
@@ -970,8 +970,8 @@ Module MOD_Tiebacks
                 dhu(0) = Tiebacks(MyTB.Index).Dfix / Uts
 
                 If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(0), DS, MyB, MySoils, P3)
-                MySL = SoilAt_XYZ(MyN, X(0), Y(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False, P3)
-                iLayer = LayerAt_XYZ(MyN, X(0), Y(0), MyST, MyB, DS, False)
+                MySL = ModMain.SoilAt_XYZ(MyN, X(0), Y(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False, P3)
+                iLayer = ModMain.LayerAt_XYZ(MyN, X(0), Y(0), MyST, MyB, DS, False)
 
 
                 If iLayer >= 0 Then
@@ -1005,13 +1005,13 @@ Module MOD_Tiebacks
                     dhu(i) = dhu(0)
 
                     If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
-                    MySL = SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-                    iLayer = LayerAt_XYZ(MyN, X(i), Y(i), MyST, MyB, DS, False)
+                    MySL = ModMain.SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+                    iLayer = ModMain.LayerAt_XYZ(MyN, X(i), Y(i), MyST, MyB, DS, False)
 
 
                     If iLayer >= 0 Then
 
-                        TFu(i) = tf_R(MyN, X(i), Y(i), THETArad, Tiebacks(MyTB.Index).Dfix, MyST, GWT, MyB, MyU, MySoils, tempUserCode, DS, False, UseSlopeCodeB, Project3D)
+                        TFu(i) = tf_R(MyN, X(i), Y(i), THETArad, Tiebacks(MyTB.Index).Dfix, MyST, GWT, MyB, MyU, MySoils, tempUserCode, DS, False, UseSlopeCodeB, MOD_3D_Project.Project3D)
 
                         dR1(i) = MySoils(MyB.MyLayerIndex(iLayer)).E / (2.0# * (1.0# + MySoils(MyB.MyLayerIndex(iLayer)).v))
                         Eem(i) = MySoils(MyB.MyLayerIndex(iLayer)).m
@@ -1277,16 +1277,16 @@ Module MOD_Tiebacks
             dfsh = 1000.0#
             dfsh = 1.0# / DS.ProjectInfo.ConvC
 
-            RWT = Water_EL(MyN, GWT, X)
+            RWT = MODwater.Water_EL(MyN, GWT, X)
 
 
-            ShortTermU = Water_U(MyN, GWT, X, Y, MyU, DS.ProjectInfo, DS)
+            ShortTermU = MODwater.Water_U(MyN, GWT, X, Y, MyU, DS.ProjectInfo, DS)
             If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, MyB, MySoils, P3)
-            sig1 = SVE(MyN, X, Y, RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
+            sig1 = ModMain.SVE(MyN, X, Y, RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
 
             'Horizontal stress from KO of that soil (Approximate method)
-            MySL = SoilAt_XYZ(MyN, X, Y, MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-            MyLayerIndex = LayerAt_XYZ(MyN, X, Y, MyST, MyB, DS, False)
+            MySL = ModMain.SoilAt_XYZ(MyN, X, Y, MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+            MyLayerIndex = ModMain.LayerAt_XYZ(MyN, X, Y, MyST, MyB, DS, False)
 
             If MyLayerIndex >= 0 Then
 
@@ -1390,18 +1390,18 @@ Module MOD_Tiebacks
                     X(0) = MyTB.X - MyTB.Lfree * Math.Cos(THETArad)
                     Y(0) = MyTB.Z - MyTB.Lfree * Math.Sin(THETArad)
 
-                    RWT = Water_EL(MyN, GWT, X(0))
-                    ShortTermU = Water_UatXYZ(MyN, GWT, MyST, MyST, X(0), Y(0), 0.0#, MyU, DS.ProjectInfo, DS)
+                    RWT = MODwater.Water_EL(MyN, GWT, X(0))
+                    ShortTermU = MODwater.Water_UatXYZ(MyN, GWT, MyST, MyST, X(0), Y(0), 0.0#, MyU, DS.ProjectInfo, DS)
                     If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(0), DS, MyB, MySoils, P3)
 
                     'Vertical SigV Effective
-                    D1(0) = SVE(MyN, X(0), Y(0), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
+                    D1(0) = ModMain.SVE(MyN, X(0), Y(0), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
                     ' B is the grout diameter in the length unit of the support coordinates.
                     B(0) = Dfix / DS.ProjectInfo.ConvLD
                     DX1 = MyTB.Lfix / nF
 
-                    MySL = SoilAt_XYZ(MyN, X(0), Y(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-                    MyLayerIndex = LayerAt_XYZ(MyN, X(0), Y(0), MyST, MyB, DS, False)
+                    MySL = ModMain.SoilAt_XYZ(MyN, X(0), Y(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+                    MyLayerIndex = ModMain.LayerAt_XYZ(MyN, X(0), Y(0), MyST, MyB, DS, False)
 
 
                     If MyLayerIndex >= 0 Then
@@ -1434,14 +1434,14 @@ Module MOD_Tiebacks
 
                     'first node
                     i = 0
-                    RWT = Water_EL(MyN, GWT, X(i))
-                    ShortTermU = Water_UatXYZ(MyN, GWT, MyST, MyST, X(i), Y(i), 0.0#, MyU, DS.ProjectInfo, DS)
+                    RWT = MODwater.Water_EL(MyN, GWT, X(i))
+                    ShortTermU = MODwater.Water_UatXYZ(MyN, GWT, MyST, MyST, X(i), Y(i), 0.0#, MyU, DS.ProjectInfo, DS)
                     If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
-                    D1(i) = SVE(MyN, X(i), Y(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, tempUserCode, True)
+                    D1(i) = ModMain.SVE(MyN, X(i), Y(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, tempUserCode, True)
                     B(i) = B(0)
 
-                    MySL = SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-                    MyLayerIndex = LayerAt_XYZ(MyN, X(i), Y(i), MyST, MyB, DS, False)
+                    MySL = ModMain.SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+                    MyLayerIndex = ModMain.LayerAt_XYZ(MyN, X(i), Y(i), MyST, MyB, DS, False)
 
                     If MyLayerIndex >= 0 Then
                         UsedKO(0) = D1(0) * MyB.Ko(MyLayerIndex)
@@ -1470,15 +1470,15 @@ Module MOD_Tiebacks
                         X(i) = X(0) - DX1 * Math.Cos(THETArad) * i
                         Y(i) = Y(0) - DX1 * Math.Sin(THETArad) * i
 
-                        RWT = Water_EL(MyN, GWT, X(i))
-                        ShortTermU = Water_UatXYZ(MyN, GWT, MyST, MyST, X(i), Y(i), 0.0#, MyU, DS.ProjectInfo, DS)
+                        RWT = MODwater.Water_EL(MyN, GWT, X(i))
+                        ShortTermU = MODwater.Water_UatXYZ(MyN, GWT, MyST, MyST, X(i), Y(i), 0.0#, MyU, DS.ProjectInfo, DS)
                         If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
 
-                        D1(i) = SVE(MyN, X(i), Y(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
+                        D1(i) = ModMain.SVE(MyN, X(i), Y(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
                         B(i) = B(0)
 
-                        MySL = SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-                        MyLayerIndex = LayerAt_XYZ(MyN, X(i), Y(i), MyST, MyB, DS, False)
+                        MySL = ModMain.SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+                        MyLayerIndex = ModMain.LayerAt_XYZ(MyN, X(i), Y(i), MyST, MyB, DS, False)
 
                         If MyLayerIndex >= 0 Then
 
@@ -1524,8 +1524,8 @@ Module MOD_Tiebacks
                 '*********************************************************
 
                 If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(0), DS, MyB, MySoils, P3)
-                MySL = SoilAt_XYZ(MyN, X(0), Y(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-                MyLayerIndex = LayerAt_XYZ(MyN, X(0), Y(0), MyST, MyB, DS, False)
+                MySL = ModMain.SoilAt_XYZ(MyN, X(0), Y(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+                MyLayerIndex = ModMain.LayerAt_XYZ(MyN, X(0), Y(0), MyST, MyB, DS, False)
 
 
                 If MyLayerIndex >= 0 Then
@@ -1543,8 +1543,8 @@ Module MOD_Tiebacks
                 i = 0
                 B(i) = B(0)
                 If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
-                MySL = SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-                MyLayerIndex = LayerAt_XYZ(MyN, X(i), Y(i), MyST, MyB, DS, False)
+                MySL = ModMain.SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+                MyLayerIndex = ModMain.LayerAt_XYZ(MyN, X(i), Y(i), MyST, MyB, DS, False)
 
                 If MyLayerIndex >= 0 Then
                     Gmax(i) = MySL.Bond
@@ -1558,8 +1558,8 @@ Module MOD_Tiebacks
                     Y(i) = Y(0) - DX1 * Math.Sin(THETArad) * i
                     B(i) = B(0)
                     If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
-                    MySL = SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-                    MyLayerIndex = LayerAt_XYZ(MyN, X(i), Y(i), MyST, MyB, DS, False)
+                    MySL = ModMain.SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+                    MyLayerIndex = ModMain.LayerAt_XYZ(MyN, X(i), Y(i), MyST, MyB, DS, False)
 
 
                     If MyLayerIndex >= 0 Then
@@ -1703,12 +1703,12 @@ Module MOD_Tiebacks
                     STRP.X(0) = MyTB.X - MyTB.Lfree * Math.Cos(THETArad)
                     STRP.Z(0) = MyTB.Z - MyTB.Lfree * Math.Sin(THETArad)
 
-                    RWT = Water_EL(MyN, GWT, STRP.X(0))
-                    ShortTermU = Water_UatXYZ(MyN, GWT, MyST, MyST, STRP.X(0), STRP.Z(0), 0.0#, MyU, DS.ProjectInfo, DS)
+                    RWT = MODwater.Water_EL(MyN, GWT, STRP.X(0))
+                    ShortTermU = MODwater.Water_UatXYZ(MyN, GWT, MyST, MyST, STRP.X(0), STRP.Z(0), 0.0#, MyU, DS.ProjectInfo, DS)
                     If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(0), DS, MyB, MySoils, P3)
 
                     'Vertical SigV Effective and total
-                    STRP.SVeff(0) = SVE(MyN, STRP.X(0), STRP.Z(0), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
+                    STRP.SVeff(0) = ModMain.SVE(MyN, STRP.X(0), STRP.Z(0), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
                     ' Total vertical stress is rebuilt as effective stress plus the pore pressure
                     ' at the node.
                     STRP.SVtot(0) = STRP.SVeff(0) + ShortTermU
@@ -1716,8 +1716,8 @@ Module MOD_Tiebacks
                     B(0) = Dfix / DS.ProjectInfo.ConvLD
                     DX1 = MyTB.Lfix / nF
 
-                    MySL = SoilAt_XYZ(MyN, STRP.X(0), STRP.Z(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-                    MyLayerIndex = LayerAt_XYZ(MyN, STRP.X(0), STRP.Z(0), MyST, MyB, DS, False)
+                    MySL = ModMain.SoilAt_XYZ(MyN, STRP.X(0), STRP.Z(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+                    MyLayerIndex = ModMain.LayerAt_XYZ(MyN, STRP.X(0), STRP.Z(0), MyST, MyB, DS, False)
 
 
                     If MyLayerIndex >= 0 Then
@@ -1749,15 +1749,15 @@ Module MOD_Tiebacks
 
                     'first node
                     i = 0
-                    RWT = Water_EL(MyN, GWT, STRP.X(i))
-                    ShortTermU = Water_UatXYZ(MyN, GWT, MyST, MyST, STRP.X(i), STRP.Z(i), 0.0#, MyU, DS.ProjectInfo, DS)
+                    RWT = MODwater.Water_EL(MyN, GWT, STRP.X(i))
+                    ShortTermU = MODwater.Water_UatXYZ(MyN, GWT, MyST, MyST, STRP.X(i), STRP.Z(i), 0.0#, MyU, DS.ProjectInfo, DS)
                     If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
-                    STRP.SVeff(i) = SVE(MyN, STRP.X(i), STRP.Z(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, tempUserCode, True)
+                    STRP.SVeff(i) = ModMain.SVE(MyN, STRP.X(i), STRP.Z(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, tempUserCode, True)
                     STRP.SVtot(i) = STRP.SVeff(i) + ShortTermU
                     B(i) = B(0)
 
-                    MySL = SoilAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-                    MyLayerIndex = LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, DS, False)
+                    MySL = ModMain.SoilAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+                    MyLayerIndex = ModMain.LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, DS, False)
 
                     If MyLayerIndex >= 0 Then
                         STRP.SHeff(0) = STRP.SVeff(0) * MyB.Ko(MyLayerIndex)
@@ -1786,16 +1786,16 @@ Module MOD_Tiebacks
                         STRP.Z(i) = STRP.Z(0) - DX1 * Math.Sin(THETArad) * i
                         STRP.D_Shaft(i) = B(0)
 
-                        RWT = Water_EL(MyN, GWT, STRP.X(i))
-                        ShortTermU = Water_UatXYZ(MyN, GWT, MyST, MyST, STRP.X(i), STRP.Z(i), 0.0#, MyU, DS.ProjectInfo, DS)
+                        RWT = MODwater.Water_EL(MyN, GWT, STRP.X(i))
+                        ShortTermU = MODwater.Water_UatXYZ(MyN, GWT, MyST, MyST, STRP.X(i), STRP.Z(i), 0.0#, MyU, DS.ProjectInfo, DS)
                         If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
 
-                        STRP.SVeff(i) = SVE(MyN, STRP.X(i), STRP.Z(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
+                        STRP.SVeff(i) = ModMain.SVE(MyN, STRP.X(i), STRP.Z(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
                         STRP.SVtot(i) = STRP.SVeff(i) + ShortTermU
                         B(i) = B(0)
 
-                        MySL = SoilAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-                        MyLayerIndex = LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, DS, False)
+                        MySL = ModMain.SoilAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+                        MyLayerIndex = ModMain.LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, DS, False)
 
                         If MyLayerIndex >= 0 Then
 
@@ -1837,8 +1837,8 @@ Module MOD_Tiebacks
                 DX1 = MyTB.Lfix / nF
 
                 If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(0), DS, MyB, MySoils, P3)
-                MySL = SoilAt_XYZ(MyN, STRP.X(0), STRP.Z(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-                MyLayerIndex = LayerAt_XYZ(MyN, STRP.X(0), STRP.Z(0), MyST, MyB, DS, False)
+                MySL = ModMain.SoilAt_XYZ(MyN, STRP.X(0), STRP.Z(0), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+                MyLayerIndex = ModMain.LayerAt_XYZ(MyN, STRP.X(0), STRP.Z(0), MyST, MyB, DS, False)
 
 
                 If MyLayerIndex >= 0 Then
@@ -1857,8 +1857,8 @@ Module MOD_Tiebacks
                 B(i) = B(0)
                 STRP.D_Shaft(i) = B(0)
                 If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
-                MySL = SoilAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-                MyLayerIndex = LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, DS, False)
+                MySL = ModMain.SoilAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+                MyLayerIndex = ModMain.LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, DS, False)
 
                 If MyLayerIndex >= 0 Then
                     STRP.tf_shaft(i) = MySL.Bond
@@ -1873,8 +1873,8 @@ Module MOD_Tiebacks
                     B(i) = B(0)
                     STRP.D_Shaft(i) = B(0)
                     If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
-                    MySL = SoilAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
-                    MyLayerIndex = LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, DS, False)
+                    MySL = ModMain.SoilAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
+                    MyLayerIndex = ModMain.LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), MyST, MyB, DS, False)
 
 
                     If MyLayerIndex >= 0 Then
@@ -1937,8 +1937,8 @@ Module MOD_Tiebacks
 
                     If c > 0.0# Then
                         Dim numerator As Double = 1.12 'Developed for 402 triaxial data with c< 200 psf
-                        If GeneralInfo().UnitSystem = 2 Then numerator = 56.2
-                        If GeneralInfo().UnitSystem > 2 Then numerator = 56.2 * UnitConvert(1).S / UnitConvert(GeneralInfo().UnitSystem - 1).S
+                        If MOD_3D_Project.GeneralInfo().UnitSystem = 2 Then numerator = 56.2
+                        If MOD_3D_Project.GeneralInfo().UnitSystem > 2 Then numerator = 56.2 * UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S
                         Cadh = numerator / c
                         Cadh = Math.Min(Cadh, 3.0#)
                         Cadh = Math.Max(Cadh, 0.25)
@@ -1949,11 +1949,11 @@ Module MOD_Tiebacks
 
                 Case Tieback.Adhesion_Mode_FHWA_GEC8_CFA
                     Dim FHWA_CFA As New FHWA_CFA_Methods
-                    Cadh = FHWA_CFA.FHWA_adhesion_alpha(c, Project3D.GeneralInfo)
+                    Cadh = FHWA_CFA.FHWA_adhesion_alpha(c, MOD_3D_Project.Project3D.GeneralInfo)
 
                 Case Tieback.Adhesion_Mode_FHWA_GEC10_DRILLED, Tieback.Adhesion_Mode_FHWA_1999_DrilledPiles
                     Dim FHWA_DRI As New FHWA_DRILLED_PILE_METHODS
-                    Cadh = FHWA_DRI.FHWA_adhesion_alpha(c, Project3D.GeneralInfo)
+                    Cadh = FHWA_DRI.FHWA_adhesion_alpha(c, MOD_3D_Project.Project3D.GeneralInfo)
 
 
             End Select

@@ -515,7 +515,7 @@ Module MOD_TimberDesign
             ' Dimensions are converted into unit system 1 so the thresholds of 12 compare in that
             ' system's length unit.
             If MyI.UnitSystem > 1 Then
-                Dim UC As UnitConversion = DetermineUnitConvertor(MyI.UnitSystem, 1)
+                Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
                 [DIM] = [DIM] * UC.Dx
                 Fb = Fb * UC.fc
                 DIMx *= UC.Dx
@@ -560,7 +560,7 @@ Module MOD_TimberDesign
             DIMx = b
             Fb = Fbo
             If MyI.UnitSystem > 1 Then
-                Dim UC As UnitConversion = DetermineUnitConvertor(MyI.UnitSystem, 1)
+                Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
                 [DIM] = [DIM] * UC.Dx
                 Fb = Fb * UC.fc
                 DIMx *= UC.Dx
@@ -602,7 +602,7 @@ Module MOD_TimberDesign
             DIMx = b
             Fb = Fbo
             If MyI.UnitSystem > 1 Then
-                Dim UC As UnitConversion = DetermineUnitConvertor(MyI.UnitSystem, 1)
+                Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
                 [DIM] = [DIM] * UC.Dx
                 Fb = Fb * UC.fc
                 DIMx *= UC.Dx
@@ -645,7 +645,7 @@ Module MOD_TimberDesign
             [DIM] = d
             Fb = Fbo * Cf
             If MyI.UnitSystem > 1 Then
-                Dim UC As UnitConversion = DetermineUnitConvertor(MyI.UnitSystem, 1)
+                Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
                 [DIM] = [DIM] * UC.Dx
                 Fb = Fb * UC.fc
             End If
@@ -668,7 +668,7 @@ Module MOD_TimberDesign
             [DIM] = d
             Fb = Fco * Cf
             If MyI.UnitSystem > 1 Then
-                Dim UC As UnitConversion = DetermineUnitConvertor(MyI.UnitSystem, 1)
+                Dim UC As ModMain.UnitConversion = ModMain.DetermineUnitConvertor(MyI.UnitSystem, 1)
                 [DIM] = [DIM] * UC.Dx
                 Fb = Fb * UC.fc
             End If

@@ -52,7 +52,7 @@ Module MOD_WallResults
         ''' </summary>
         Function W() As Double
             Try
-                Return Project3D.WallSections(MyWallIndex).W
+                Return MOD_3D_Project.Project3D.WallSections(MyWallIndex).W
             Catch ex As Exception
                 Return 0.5
             End Try
@@ -62,7 +62,7 @@ Module MOD_WallResults
         ''' </summary>
         Function S() As Double
             Try
-                Return Project3D.WallSections(MyWallIndex).S
+                Return MOD_3D_Project.Project3D.WallSections(MyWallIndex).S
             Catch ex As Exception
                 Return 1
             End Try
@@ -77,7 +77,7 @@ Module MOD_WallResults
         ''' </summary>
         Function WallType() As Integer
             If UseRT_Wall = False Then
-                Return Project3D.WallSections(MyWallIndex).WallType
+                Return MOD_3D_Project.Project3D.WallSections(MyWallIndex).WallType
             Else
                 Return 7
             End If
@@ -441,10 +441,10 @@ Module MOD_WallResults
             ' Each spring holds per-stage arrays, so every node's four springs are sized to n
             ' stages here.
             For i As Integer = 0 To nD
-                Redim_SoilSpringStages(SpLI(i), n)
-                Redim_SoilSpringStages(SpLJ(i), n)
-                Redim_SoilSpringStages(SpRI(i), n)
-                Redim_SoilSpringStages(SpRJ(i), n)
+                MOD_DeepCalculator.Redim_SoilSpringStages(SpLI(i), n)
+                MOD_DeepCalculator.Redim_SoilSpringStages(SpLJ(i), n)
+                MOD_DeepCalculator.Redim_SoilSpringStages(SpRI(i), n)
+                MOD_DeepCalculator.Redim_SoilSpringStages(SpRJ(i), n)
             Next
 
             ReDim dx(0 To nD, 0 To n), dz(0 To nD, 0 To n), dxSlave(0 To nD, 0 To n), an(0 To nD, 0 To n)
@@ -841,10 +841,10 @@ Module MOD_WallResults
                 Dim MyE As Integer = RES.iExc.GetUpperBound(0)
                 Dim i_node As Integer, stage As Integer
                 For i_node = 0 To Nd()
-                    Redim_SoilSpringStages(W2.SpLI(i_node), MyE)
-                    Redim_SoilSpringStages(W2.SpLJ(i_node), MyE)
-                    Redim_SoilSpringStages(W2.SpRI(i_node), MyE)
-                    Redim_SoilSpringStages(W2.SpRJ(i_node), MyE)
+                    MOD_DeepCalculator.Redim_SoilSpringStages(W2.SpLI(i_node), MyE)
+                    MOD_DeepCalculator.Redim_SoilSpringStages(W2.SpLJ(i_node), MyE)
+                    MOD_DeepCalculator.Redim_SoilSpringStages(W2.SpRI(i_node), MyE)
+                    MOD_DeepCalculator.Redim_SoilSpringStages(W2.SpRJ(i_node), MyE)
                     For stage = 0 To MyE
                         W2.SpLI(i_node).R(stage) = SpLI(i_node).R(stage)
                         W2.SpLJ(i_node).R(stage) = SpLJ(i_node).R(stage)

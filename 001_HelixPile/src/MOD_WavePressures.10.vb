@@ -22,8 +22,8 @@ Partial Module MOD_WavePressures
                                           ByRef MyXML As MyXML_Result,
                                           ByRef MySIDE As Integer, ByRef P3 As Project3D_Deep) As Integer
 
-            Dim MyST As Stage = DS.Stages(MyN)
-            Dim EL_layer_head As Double = Y_Surface(Wres.RES.x, MyST)
+            Dim MyST As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim EL_layer_head As Double = ModMain.Y_Surface(Wres.RES.x, MyST)
             Dim Ymudline As Double = Wres.RES.Top
             Dim BERM_ALPHA_RAD As Double = RAD(BETA)
             MyXML.Add_SimpleText("Examine PROVERBS approach for wave pressures & berms:")
@@ -37,7 +37,7 @@ Partial Module MOD_WavePressures
             Dim B As Double = 0.5 * (Bmw + bB)
             ' Water depth is measured from ELW down to the ground at the berm base. A zero depth
             ' makes the ratios below Infinity or NaN, because Double division does not throw.
-            Dim hwater As Double = ELW - Y_Surface(XbermBase, MyST)
+            Dim hwater As Double = ELW - ModMain.Y_Surface(XbermBase, MyST)
             MyXML.Add_SimpleEqual("h", "sw", Math.Round(hwater, 3), DS.ProjectInfo.UnitL & " water depth at base of berm")
             MyXML.Add_SimpleEqual("h", "b", Math.Round(BermHeight, 3), DS.ProjectInfo.UnitL & " berm height")
             MyXML.Add_SimpleEqual("H", "si", Math.Round(Hs, 3), DS.ProjectInfo.UnitL & " incident significant wave height at toe of structure")

@@ -17,7 +17,7 @@ Partial Module MOD_WavePressures
             Dim bb As Double, hh As Double, hb As Double, hw As Double
 
             Dim EQ As Integer
-            Dim MyStage As Stage = DS.Stages(MyN)
+            Dim MyStage As MOD_StageClass.Stage = DS.Stages(MyN)
             a = EL_SUR
             ' The berm is read at the first footing point, or at the last one when MySIDE is
             ' positive.
@@ -38,7 +38,7 @@ Partial Module MOD_WavePressures
             Dim bsur As Double = 0.5 * (bb + hb)
             MyXML.Add_FractionTwoByOne("B", "eq", "B", "b.base", "", "B", "b.top", "", "2", "", "", Math.Round(bsur, 3), DS.ProjectInfo.UnitL & " average berm widht")
             ' Water depth from the water level down to the surface at hh.
-            Dim hs_mo As Double = ELW - Y_SurfaceGeneral(MyN, hh, DS) 'Depth below mean operational water level another representation of water depth
+            Dim hs_mo As Double = ELW - ModMain.Y_SurfaceGeneral(MyN, hh, DS) 'Depth below mean operational water level another representation of water depth
             Dim LL As Double = ReturnWaveLength(WaveLengthMethod, DS.ProjectInfo, MyXML)
             ' s_mo uses the wave length LL returned here, while the v2 ratios below use the stored
             ' field L.
@@ -62,9 +62,9 @@ Partial Module MOD_WavePressures
                     Dim SurfaceOk As Boolean
                     If MySIDE <= 0 Then
                         ' ALPHA is in radians, since DEG converts it for display.
-                        SurfaceOk = SingleStageSurfaceAlpha(ALPHA, MyStage, True)
+                        SurfaceOk = ModMain.SingleStageSurfaceAlpha(ALPHA, MyStage, True)
                     Else
-                        SurfaceOk = SingleStageSurfaceAlpha(ALPHA, MyStage, False)
+                        SurfaceOk = ModMain.SingleStageSurfaceAlpha(ALPHA, MyStage, False)
                     End If
                     If SurfaceOk Then
                         MyXML.Add_SimpleEqual(GREEK_ALPHA, "surface", Math.Round(DEG(ALPHA), 2), "deg single surface angle")

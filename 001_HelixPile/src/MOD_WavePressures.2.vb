@@ -110,7 +110,7 @@ Partial Module MOD_WavePressures
                 settings.Encoding = New System.Text.UTF8Encoding
                 Dim xWriter As XmlWriter = XmlWriter.Create(XML_SETTINGS, settings)
                 xWriter.WriteStartElement("WaveAnalysisOptions")
-                xWriter.WriteAttributeString("Version", MyVersion)
+                xWriter.WriteAttributeString("Version", ModMain.MyVersion)
                 WriteToXml(xWriter, "STAGE")
                 xWriter.WriteEndElement() 'WaveAnalysisOptions
                 ' Flush and Close must run before ToString, or buffered output may be missing from

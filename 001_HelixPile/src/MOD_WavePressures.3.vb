@@ -363,7 +363,7 @@ Partial Module MOD_WavePressures
         ''' <param name="UseStandardFactor">Whether the wave load factor should be divided by the standard factor.</param>
         Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As MOD_Footings.Footing, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef Wres As MOD_PileCapResults.WaveResult, ByVal AmplifyWavePressures As Boolean, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByVal UseStandardFactor As Boolean, ByVal StandardFactor As Double)
             If EnableQuayModule = False Then Exit Sub   ' skip when disabled
-            Dim MySt As Stage = DS.Stages(MyN)
+            Dim MySt As MOD_StageClass.Stage = DS.Stages(MyN)
             Dim ang As Double = AngleWaveDEG
             ' This reads this object's Side, while the side selection below reads the stage's
             ' WaveSettings.Side. Side 2 ignores AngleWaveDEG and always uses 180 degrees.
@@ -372,16 +372,16 @@ Partial Module MOD_WavePressures
             ' must hold at least two points.
             Dim PT_wall As List(Of Node3D) = FT.ReturnMinMaxPTSatVector(ang)  ' perpendicular vector
             ' surface levels
-            Dim lsl As Double = Y_Surface(MyN, PT_wall(0).X, DS.Stages(MyN))
-            Dim rsl As Double = Y_Surface(MyN, PT_wall(1).X, DS.Stages(MyN))
+            Dim lsl As Double = ModMain.Y_Surface(MyN, PT_wall(0).X, DS.Stages(MyN))
+            Dim rsl As Double = ModMain.Y_Surface(MyN, PT_wall(1).X, DS.Stages(MyN))
 
             ' Exits before any wall points are added to Wres, so a stage skipped here stores
             ' neither points nor an overtopping rate.
             If FT.z + FT.T <= Math.Min(rsl, lsl) Then Exit Sub  ' skip when the lowest point is above the surface levels
 
             Wres.PTFT.AddRange(PT_wall)
-            Dim YWl As Double = Y_water(MyN, DS.Stages(MyN).Water, PT_wall(0).X, FT.x)  ' water level
-            Dim YWr As Double = Y_water(MyN, DS.Stages(MyN).Water, PT_wall(1).X, FT.x)  ' water level
+            Dim YWl As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, PT_wall(0).X, FT.x)  ' water level
+            Dim YWr As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, PT_wall(1).X, FT.x)  ' water level
 
             ' From here on MyXML is called without a Nothing check, so the caller must pass a
             ' report.

@@ -28,20 +28,20 @@ Partial Module MOD_WavePressures
             ' untouched.
             If EnableQuayModule Then
 
-                Dim ST As Stage = DS.Stages(MyN)
+                Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
 
                 'Get general data
                 Dim Input As New List(Of Node3D)
                 Input.Add(New Node3D With {.X = P.X, .Y = P.Y, .Z = P.Z})
                 ' The right ground level is taken equal to the left one, both read at the pile's
                 ' X.
-                Dim ELGL As Double = Y_Surface(MyN, Input(0).X, DS.Stages(MyN))
+                Dim ELGL As Double = ModMain.Y_Surface(MyN, Input(0).X, DS.Stages(MyN))
                 Dim ELGR As Double = ELGL
                 ' Piles whose Z is at or below the ground level need no wave check, so the sub
                 ' returns before anything is written to the report or to Wres.
                 If P.Z <= Math.Min(ELGR, ELGL) Then Exit Sub
 
-                Dim ELwL As Double = Y_water(MyN, DS.Stages(MyN).Water, Input(0).X, P.X)
+                Dim ELwL As Double = MODwater.Y_water(MyN, DS.Stages(MyN).Water, Input(0).X, P.X)
                 Dim ELwR As Double = ELwL
 
                 'Show in xml

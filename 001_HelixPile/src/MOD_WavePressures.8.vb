@@ -42,7 +42,7 @@ Partial Module MOD_WavePressures
 
             ' Replaces the top-minus-length start value with the ground level at the wall's x for
             ' this stage. DEPTH below turns negative when that ground sits above ELW.
-            ELBOT = Y_Surface(Wres.RES.x, DS.Stages(MyN))
+            ELBOT = ModMain.Y_Surface(Wres.RES.x, DS.Stages(MyN))
 
             'water depth at wall
             Dim DEPTH As Double = ELW - ELBOT
@@ -144,14 +144,14 @@ Partial Module MOD_WavePressures
                     ' We will use the specified water depth from the user and modified using the Goda (1992) method only
 
                     'set b to position relative to XFAR
-                    YFAR = Y_Surface(XFAR, ST)
+                    YFAR = ModMain.Y_Surface(XFAR, ST)
                     If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("EL", "ground.far", Math.Round(YFAR, 3), DS.ProjectInfo.UnitL & " at xfar")
                     Dim b_far As Double = DEPTH
                     ' Water depth at the far point. It drives the rubble-mound lambda, alpha2, the
                     ' Takahashi terms and ho.
                     b_far = ELW - YFAR
 
-                    Dim YMIDH1 As Double = Y_Surface(MIDH2, ST)
+                    Dim YMIDH1 As Double = ModMain.Y_Surface(MIDH2, ST)
                     ' Water depth at MIDH2, used by alpha1 and alpha3. MIDH1 is the depth at the
                     ' wall.
                     Dim h1 As Double = ELW - YMIDH1

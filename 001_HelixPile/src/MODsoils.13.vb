@@ -862,7 +862,7 @@ Partial Module MODsoils
             ' built with kPaToPsf). This call comes after all fields are assigned, so nothing set
             ' above is skipped by it.
             If MyI.UnitSystem <> 1 Then
-                ModifyUnits_Soil(TheRock, DetermineUnitConvertor(1, MyI.UnitSystem), True)
+                ModifyUnits_Soil(TheRock, ModMain.DetermineUnitConvertor(1, MyI.UnitSystem), True)
             End If
             Return TheRock
         End Function

@@ -247,7 +247,7 @@ Partial Module MODsoils
             If knowSoilTypeFromCommand > 0 Then
                 ' Defaults load before the second pass so that explicit keys in the same command
                 ' override them, wherever they sit in the text.
-                soil.SetParametersFromKnownSoil(Project3D.GeneralInfo, knowSoilTypeFromCommand)
+                soil.SetParametersFromKnownSoil(MOD_3D_Project.Project3D.GeneralInfo, knowSoilTypeFromCommand)
                 ' Name and Description are taken from the known soil
                 soil.Name = KnownSoil.ReturnPrefferedName(knowSoilTypeFromCommand)
                 soil.Description = KnownSoil.ReturnPrefferedName(knowSoilTypeFromCommand)

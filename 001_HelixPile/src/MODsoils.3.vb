@@ -469,15 +469,15 @@ Partial Module MODsoils
         End If
 
         If MyVER >= 9.02 Then
-            S.D10 = GetTextToCharNew(e, n, DIVS)
-            S.D30 = GetTextToCharNew(e, n, DIVS)
-            S.D60 = GetTextToCharNew(e, n, DIVS)
-            S.Cu = GetTextToCharNew(e, n, DIVS)
-            S.Ccc = GetTextToCharNew(e, n, DIVS)
-            S.eVoid = GetTextToCharNew(e, n, DIVS)
-            S.gSolids = GetTextToCharNew(e, n, DIVS)
-            S.LLlimit = GetTextToCharNew(e, n, DIVS)
-            S.PLlimit = GetTextToCharNew(e, n, vbCrLf)
+            S.D10 = ModMain.GetTextToCharNew(e, n, DIVS)
+            S.D30 = ModMain.GetTextToCharNew(e, n, DIVS)
+            S.D60 = ModMain.GetTextToCharNew(e, n, DIVS)
+            S.Cu = ModMain.GetTextToCharNew(e, n, DIVS)
+            S.Ccc = ModMain.GetTextToCharNew(e, n, DIVS)
+            S.eVoid = ModMain.GetTextToCharNew(e, n, DIVS)
+            S.gSolids = ModMain.GetTextToCharNew(e, n, DIVS)
+            S.LLlimit = ModMain.GetTextToCharNew(e, n, DIVS)
+            S.PLlimit = ModMain.GetTextToCharNew(e, n, vbCrLf)
         End If
 
         Return n

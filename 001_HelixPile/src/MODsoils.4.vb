@@ -464,7 +464,7 @@ jump2:
                 ' The appended tab terminates the last field, so every column is delimited on both
                 ' sides for GetString_SkipChar.
                 Earray(j) = LineInput(cnt) & vbTab
-                Smart_DecimalStringReplace(Earray(j), ".")
+                ModMain.Smart_DecimalStringReplace(Earray(j), ".")
                 If tempVAL = 0 And j = ROCK_TYPE_Chalk Then
                     jik1 = 2
                     jikend = ROCK_TYPE_Dolomite

@@ -143,15 +143,15 @@ Partial Module MODsoils
         End If
         With MyXL
 
-            .Add_TwoParameterMultiply("S", "u", "0.06 N", "SPT", Math.Round(PA, 5), "", Math.Round(0.06 * N * PA, 3), Project3D.GeneralInfo.UnitS)
+            .Add_TwoParameterMultiply("S", "u", "0.06 N", "SPT", Math.Round(PA, 5), "", Math.Round(0.06 * N * PA, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
 
 
-            .Add_SimpleEqual("S", "u.min", Math.Round(MinSu, 3), Project3D.GeneralInfo.UnitS & "(min value)")
+            .Add_SimpleEqual("S", "u.min", Math.Round(MinSu, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS & "(min value)")
 
             ' This is the same max as Soil_EST_Su_Nspt. The two lines above write its parts to the
             ' report before the result.
             MyVal = Math.Max(0.06 * N * PA, MinSu)
-            .Add_SimpleEqual("S", "u", Math.Round(MyVal, 3), Project3D.GeneralInfo.UnitS)
+            .Add_SimpleEqual("S", "u", Math.Round(MyVal, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
 
         End With
         Soil_EST_Su_Nspt_KSF = MyVal

@@ -273,7 +273,7 @@ Partial Module MODsoils
 
                 ' The kReese default depends on the global GeneralInfo.UnitSystem at load time: 20
                 ' when it is 1, 5000 otherwise.
-                If GeneralInfo.UnitSystem = 1 Then
+                If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Then
                     s.kReese = 20
                 Else
                     s.kReese = 5000

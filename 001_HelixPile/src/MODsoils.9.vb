@@ -141,7 +141,7 @@ Partial Module MODsoils
         ' be in the project's stress units for svi / ATMo to be dimensionless.
         Dim ATMo As Double = 2.12
         If MyI.UnitSystem > 1 Then
-            ATMo *= DetermineUnitConvertorStress(1, MyI.UnitSystem)
+            ATMo *= ModMain.DetermineUnitConvertorStress(1, MyI.UnitSystem)
         End If
 
         ' tan φ = (N60 / (12.3 + 20.3·svi/ATMo))^0.34. For N60 = 30 and svi = ATMo: 30 / 32.6 =
@@ -166,7 +166,7 @@ Partial Module MODsoils
         ' stress units.
         Dim ATMo As Double = 2.12
         If MyI.UnitSystem > 1 Then
-            ATMo *= DetermineUnitConvertorStress(1, MyI.UnitSystem)
+            ATMo *= ModMain.DetermineUnitConvertorStress(1, MyI.UnitSystem)
         End If
 
         ' A zero or negative svi would divide by zero or raise a negative base, so 1 - sin φ is

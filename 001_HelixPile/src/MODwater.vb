@@ -137,9 +137,9 @@ Module MODwater
         ' system just after.
         MyW.g = 62.4
         MyW.Vary = False
-        Dim Cnv As UnitConversion
+        Dim Cnv As ModMain.UnitConversion
 
-        Cnv = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
+        Cnv = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
         ModifyUnits_GroundWater(MyW, Cnv, True, DS)
 
         ' Stages run 0 to Nstages inclusive. Z is set to -15 without unit conversion.
@@ -455,13 +455,13 @@ Module MODwater
 
                     Select Case DrawCodeIndexPt
                         Case 0 'drawing pressures U
-                            AnyMessage = i & ", " & j & "=" & Math.Round(Pw(i, j).u, Project3D.GeneralInfo.RoundF)
+                            AnyMessage = i & ", " & j & "=" & Math.Round(Pw(i, j).u, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                         Case 1 'drawing total head
                             AnyMessage = i & ", " & j & "=" & Math.Round(Pw(i, j).H, 2)
                         Case 2 'SVT
-                            AnyMessage = i & ", " & j & "=" & Math.Round(Pw(i, j).SVT, Project3D.GeneralInfo.RoundF)
+                            AnyMessage = i & ", " & j & "=" & Math.Round(Pw(i, j).SVT, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                         Case 3 'SVE
-                            AnyMessage = i & ", " & j & "=" & Math.Round(Pw(i, j).SVE, Project3D.GeneralInfo.RoundF)
+                            AnyMessage = i & ", " & j & "=" & Math.Round(Pw(i, j).SVE, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                         Case 4 'hydro
                             'we use FShyd to avoid adding more variables to the class.
                             AnyMessage = i & ", " & j & "=" & Math.Round(Pw(i, j).FShyd, 2)
@@ -473,9 +473,9 @@ Module MODwater
                     AnyMessage = i & ", " & j & "=" & Pw(i, j).OnWallIndex
                     Select Case DrawCodeIndexPt
                         Case 2 'SVT
-                            AnyMessage = i & ", " & j & "=" & Math.Round(Pw(i, j).SVT, Project3D.GeneralInfo.RoundF)
+                            AnyMessage = i & ", " & j & "=" & Math.Round(Pw(i, j).SVT, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                         Case 3 ' SVE
-                            AnyMessage = i & ", " & j & "=" & Math.Round(Pw(i, j).SVE, Project3D.GeneralInfo.RoundF)
+                            AnyMessage = i & ", " & j & "=" & Math.Round(Pw(i, j).SVE, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                     End Select
                     MyBrush.Color = Color.Green
                     g.DrawString(AnyMessage, MyfontURL, MyBrush, P1, P2)
@@ -871,7 +871,7 @@ Module MODwater
 
                 RCF = Math.Round(VAL1 + (i * DVAL), 2)
 
-                MyBrushWT.Color = interpolatedColor(RCF)
+                MyBrushWT.Color = ModMain.interpolatedColor(RCF)
                 ALineY = CType(MyY + (Y * i), Integer)
                 g.FillRectangle(MyBrushWT, X, ALineY, WL, Y)
                 g.DrawRectangle(myPen, X, ALineY, WL, Y)
@@ -1177,7 +1177,7 @@ Module MODwater
         Dim FloodComponentHydro As Double, WFArea3 As Double, V2Proj3 As Double, DLTOP2 As Double, V1proj2 As Double
         Dim DLBOT2 As Double, zcw As Double
         Dim GWI As Integer = 0 'when using hydrostatic pressures, the ground water index is always equal to zero
-        Ywater = Y_SurfaceGeneral(MyN, xs, DS)
+        Ywater = ModMain.Y_SurfaceGeneral(MyN, xs, DS)
 
         ElevWS = Water_EL(MyN, xs, DS, GWI)
         ' Unit weight for the closed-form cases; the numerical branches use the per-point

@@ -107,7 +107,7 @@ Public Class Material
 
 
             If Project.UnitSystem <> 3 Then
-                Dim uc As UnitConversion = DetermineUnitConvertor(3, Project.UnitSystem)
+                Dim uc As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(3, Project.UnitSystem)
                 For Each p In TemperaturePoints
                     p.ModifyUnits(uc)
                 Next
@@ -148,7 +148,7 @@ Public Class Material
 
 
             If Project.UnitSystem <> 3 Then
-                Dim uc As UnitConversion = DetermineUnitConvertor(3, Project.UnitSystem)
+                Dim uc As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(3, Project.UnitSystem)
 
                 For Each p In TemperaturePoints
                     p.ModifyUnits(uc)

@@ -81,44 +81,6 @@ Partial Module ModMain
         Next i
     End Sub
     ''' <summary>
-    ''' Scans positions Nstart to Nfin inclusive for the first character of MyChar and returns the
-    ''' text from Nstart up to it. For example, with "ab,c", Nstart 0 and ",", the result is "ab",
-    ''' or "ab," when the delimiter is kept. If there is no match, or Nfin runs past the end, the
-    ''' result is "".
-    ''' </summary>
-    Public Function GetTextToChar(ByVal MyS As String, ByVal Nstart As Integer, ByVal Nfin As Integer, ByVal MyChar As String, ByVal ExcludeLastChar As Boolean) As String
-        Dim i, N As Integer
-        Dim C1, C2 As Integer
-        Dim Q As String
-        Try
-            For i = Nstart To Nfin
-                C1 = Asc(MyS.Substring(i, 1))
-                C2 = Asc(MyChar)
-                Try
-                    Q = MyS.Substring(i, 1)
-                    Q = MyS.Substring(i + 1, 1)
-
-                Catch : End Try
-
-                If C1 = C2 Then
-                    N = i
-                    If ExcludeLastChar Then
-                        Return MyS.Substring(Nstart, N - Nstart)
-
-                    Else
-                        Return MyS.Substring(Nstart, N + 1 - Nstart)
-                    End If
-
-                End If
-            Next i
-            Return ""
-        Catch
-
-            Return ""
-        End Try
-
-    End Function
-    ''' <summary>
     ''' Nstart is moved past the delimiter so that repeated calls walk through the fields. If there
     ''' is no match, IndexOf gives -1, Substring throws, "" is returned, and Nstart stays unchanged.
     ''' </summary>

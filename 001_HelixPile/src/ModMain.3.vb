@@ -27,9 +27,9 @@ Partial Module ModMain
         Catch ex As Exception
         End Try
         Try
-            Dim UB As Integer = Project3D.Soils.Count - 1
+            Dim UB As Integer = MOD_3D_Project.Project3D.Soils.Count - 1
             For I = 0 To UB
-                ModifyUnits_Soil(Project3D.Soils(I), U, DoRound)
+                MODsoils.ModifyUnits_Soil(MOD_3D_Project.Project3D.Soils(I), U, DoRound)
             Next
         Catch ex As Exception
         End Try
@@ -37,11 +37,11 @@ Partial Module ModMain
 
 
         Try
-            Dim UB As Integer = Project3D.Borings.Count - 1
+            Dim UB As Integer = MOD_3D_Project.Project3D.Borings.Count - 1
 
             For I = 0 To UB
                 Try
-                    ModifyUnits_Layers(Project3D.Borings(I), U, DoRound)
+                    ModifyUnits_Layers(MOD_3D_Project.Project3D.Borings(I), U, DoRound)
                 Catch ex As Exception
 
                 End Try
@@ -60,7 +60,7 @@ Partial Module ModMain
         End Try
 
         Try
-            For Each Fin In Project3D.PileFinConfigs
+            For Each Fin In MOD_3D_Project.Project3D.PileFinConfigs
                 Fin.ModifyUnits(U.D, DoRound, U.rD)
             Next
 
@@ -257,8 +257,8 @@ Partial Module ModMain
         ModifyUnits_Materials(Timber, U, DoRound)
 
         ' GeneralInfo is always taken from the first design section.
-        Project3D.GeneralInfo = DS(0).ProjectInfo
-        ResetProjectInfo(GeneralInfo, MyU2 + 1)
+        MOD_3D_Project.Project3D.GeneralInfo = DS(0).ProjectInfo
+        ResetProjectInfo(MOD_3D_Project.GeneralInfo, MyU2 + 1)
 
         Try
             SPT_Analysis_Settings.ModifyUnits(U)
@@ -266,9 +266,9 @@ Partial Module ModMain
         End Try
         Try
 
-            If Project3D.SPT_Records IsNot Nothing Then
-                For I = 0 To Project3D.SPT_Records.Count - 1
-                    Project3D.SPT_Records(I).ConvertUnits(U, DoRound)
+            If MOD_3D_Project.Project3D.SPT_Records IsNot Nothing Then
+                For I = 0 To MOD_3D_Project.Project3D.SPT_Records.Count - 1
+                    MOD_3D_Project.Project3D.SPT_Records(I).ConvertUnits(U, DoRound)
                 Next
             End If
         Catch ex As Exception
@@ -277,9 +277,9 @@ Partial Module ModMain
 
         Try
 
-            If LoadTestRecords IsNot Nothing Then
-                For I = 0 To LoadTestRecords.GetUpperBound(0)
-                    LoadTestRecords(I).ModifyUnits(U, DoRound)
+            If MOD_LoadTest.LoadTestRecords IsNot Nothing Then
+                For I = 0 To MOD_LoadTest.LoadTestRecords.GetUpperBound(0)
+                    MOD_LoadTest.LoadTestRecords(I).ModifyUnits(U, DoRound)
                 Next
             End If
         Catch ex As Exception
@@ -288,9 +288,9 @@ Partial Module ModMain
 
         Try
 
-            If LoadTestRecordsLat IsNot Nothing Then
-                For I = 0 To LoadTestRecordsLat.GetUpperBound(0)
-                    LoadTestRecordsLat(I).ModifyUnits(U, DoRound)
+            If MOD_LoadTest.LoadTestRecordsLat IsNot Nothing Then
+                For I = 0 To MOD_LoadTest.LoadTestRecordsLat.GetUpperBound(0)
+                    MOD_LoadTest.LoadTestRecordsLat(I).ModifyUnits(U, DoRound)
                 Next
             End If
         Catch ex As Exception
@@ -349,11 +349,11 @@ Partial Module ModMain
         End If
         ' These loops have no guard. GeoTextiles and StoneColumnSections must exist, or For Each
         ' throws.
-        For Each GT In Project3D.GeoTextiles
+        For Each GT In MOD_3D_Project.Project3D.GeoTextiles
             GT.ModifyUnits_Geotextile(U, DoRound)
         Next
 
-        For Each Scs In Project3D.StoneColumnSections
+        For Each Scs In MOD_3D_Project.Project3D.StoneColumnSections
             Scs.ModifyUnits(U, DoRound)
         Next
 

@@ -99,7 +99,7 @@ Partial Module ModMain
         Dim LineLength As Double
         ' 100 is the largest scale allowed; only plates with a positive pressure lower it.
         DeterminePlateLoadDrawingScale = 100
-        If GeneralInfo.UnitSystem > 1 Then
+        If MOD_3D_Project.GeneralInfo.UnitSystem > 1 Then
             ' For UnitSystem values above 1, the minimum line width is 0.25 instead of 1.
             GraphLinescale = 0.25
         End If
@@ -119,7 +119,7 @@ Partial Module ModMain
                             LineLength = Sqrt((DS.Supports(i).MyPile.MyPlates(j).X - DS.Supports(i).MyPile.MyPlates(j - 1).X) ^ 2 + (DS.Supports(i).MyPile.MyPlates(j).Z - DS.Supports(i).MyPile.MyPlates(j - 1).Z) ^ 2)
                             LineWidth = MyG.ScaleY * Max(LineLength, GraphLinescale)
                         Else
-                            LineWidth = MyG.ScaleY * Max(DS.Supports(i).MyPile.MyPlates(j).D * MyG.ScaleX / MyG.ScaleY * GeneralInfo.ConvDX, GraphLinescale)
+                            LineWidth = MyG.ScaleY * Max(DS.Supports(i).MyPile.MyPlates(j).D * MyG.ScaleX / MyG.ScaleY * MOD_3D_Project.GeneralInfo.ConvDX, GraphLinescale)
                         End If
                         If p > 0 Then
                             ' The longest pressure arrow is 40% of the width; for example, a width
@@ -153,7 +153,7 @@ Partial Module ModMain
         Try
             For i = 0 To DS.Surcharges.Count - 1
                 If DS.Surcharges(i).IsSurface Then
-                    AdjustSurfaceSurcharge(DS.Surcharges(i), DS.Stages, DS)
+                    MOD_DesignSection.AdjustSurfaceSurcharge(DS.Surcharges(i), DS.Stages, DS)
                 End If
             Next
         Catch ex As Exception
@@ -173,7 +173,7 @@ Partial Module ModMain
         Try
             For i = 0 To DS.LineLoads.Count - 1
                 If DS.LineLoads(i).IsSurface Then
-                    AdjustSurfaceLineLoad(DS.LineLoads(i), DS.Stages, DS)
+                    MOD_DesignSection.AdjustSurfaceLineLoad(DS.LineLoads(i), DS.Stages, DS)
                 End If
             Next
         Catch ex As Exception
@@ -299,7 +299,7 @@ Partial Module ModMain
         Try
             For i = 0 To DS.LineLoads.Count - 1
                 If DS.LineLoads(i).IsSurface Then
-                    AdjustSurfaceLineLoad(DS.LineLoads(i), DS.Stages, DS)
+                    MOD_DesignSection.AdjustSurfaceLineLoad(DS.LineLoads(i), DS.Stages, DS)
                 End If
             Next
         Catch ex As Exception
@@ -307,7 +307,7 @@ Partial Module ModMain
         Try
             For i = 0 To DS.Surcharges.Count - 1
                 If DS.Surcharges(i).IsSurface Then
-                    AdjustSurfaceSurcharge(DS.Surcharges(i), DS.Stages, DS)
+                    MOD_DesignSection.AdjustSurfaceSurcharge(DS.Surcharges(i), DS.Stages, DS)
                 End If
             Next
         Catch ex As Exception

@@ -39,7 +39,7 @@ Partial Module ModMain
                     ' way, leaving S partly filled.
                     S.Converge = CDbl(xLine.InnerText)
                 Case "SurfacePoints"
-                    ReadDpointArrayFromXML(xLine, S.SurfaceL)
+                    MOD_HelicalPileAnalysisSettings.ReadDpointArrayFromXML(xLine, S.SurfaceL)
                 Case "DR_Side"
                     S.DR_Side = xLine.InnerText
                 Case "UseConventional"
@@ -174,7 +174,7 @@ Partial Module ModMain
                     ' Only collected here. It is applied after the loop, so it replaces any
                     ' MultCode list read from a MultCode element, whichever comes first in the
                     ' file.
-                    ReadBooleanArrayFromXML(xLine, multCodes)
+                    MOD_HelicalPileAnalysisSettings.ReadBooleanArrayFromXML(xLine, multCodes)
                 Case "MultCode"
                     MOD_StageClass.MultCodeUse.ReadXMLlist(xLine.ChildNodes, S.MultCode)
 

@@ -442,18 +442,18 @@ Partial Module ModMain
 
         ' Missing settings on the source stage are created first, so this call can change ST1 as
         ' well as ST2.
-        If ST1.HelicalSettings Is Nothing Then ST1.HelicalSettings = New Helical_Analysis_Settings(GeneralInfo())
-        If ST2.HelicalSettings Is Nothing Then ST2.HelicalSettings = New Helical_Analysis_Settings(GeneralInfo())
+        If ST1.HelicalSettings Is Nothing Then ST1.HelicalSettings = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo())
+        If ST2.HelicalSettings Is Nothing Then ST2.HelicalSettings = New Helical_Analysis_Settings(MOD_3D_Project.GeneralInfo())
 
         ' The helical settings are copied into ST2's own instance, while the wave and flood
         ' settings below replace ST2's objects with clones of ST1's.
         ST1.HelicalSettings.CopyTo(ST2.HelicalSettings)
 
-        If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New WaveAnalysisSettings
+        If ST1.WaveSettings Is Nothing Then ST1.WaveSettings = New MOD_WavePressures.WaveAnalysisSettings
 
         ST2.WaveSettings = ST1.WaveSettings.Clone
 
-        If ST1.FloodSettings Is Nothing Then ST1.FloodSettings = New FloodAnalysisSettings
+        If ST1.FloodSettings Is Nothing Then ST1.FloodSettings = New MOD_FloodLoads.FloodAnalysisSettings
 
         ST2.FloodSettings = ST1.FloodSettings.Clone
 

@@ -74,13 +74,13 @@ Partial Public Class SeismicWallResultCalculator
         kEQ = rMINW / (1.0 - AbsGW)
 
         If DR_SIDE <= 0 Then
-            ZSL = Y_Surface(MyW.x + MyW.RES.W, ST)
+            ZSL = ModMain.Y_Surface(MyW.x + MyW.RES.W, ST)
             ZSR = MyW.ReturnBottom
             iZwallBot = MyW.Nd
         Else
             Dim tempID As Integer = ST.SurfaceL.GetUpperBound(0)
             iZwallBot = CInt(MyW.ReturnBottom)
-            ZSL = Y_Surface(MyW.x, ST)
+            ZSL = ModMain.Y_Surface(MyW.x, ST)
         End If
 
 
@@ -90,12 +90,12 @@ Partial Public Class SeismicWallResultCalculator
         If DR_SIDE <= 0 Then
             'Left side (default )   
             Dim tempID As Integer = ST.SurfaceL.GetUpperBound(0)
-            Z = Y_Surface(MyW.x, ST)
+            Z = ModMain.Y_Surface(MyW.x, ST)
             ELw = ST.Water.Z
             ZSL = Z
         Else
             'opposite side (DR_SIDE = 1)
-            Z = Y_Surface(MyW.x + MyW.RES.W, ST)
+            Z = ModMain.Y_Surface(MyW.x + MyW.RES.W, ST)
             iLtopEL = MyW.Find_iAtEL(Z)
             ELw = ST.Water.Zexc
             ZSR = Z
@@ -165,7 +165,7 @@ Partial Public Class SeismicWallResultCalculator
                 Select Case kFlag
                     Case Is = -1
                         If MyW.RES.EL(i) <= ZSL Then 'this check should be unecessary, but we may want to skip projecting lines in unexcavated soils
-                            tempKx = SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(i), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
+                            tempKx = ModMain.SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(i), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
                             If tempKx < limK Then
                                 'consider this impervious context
                                 Wtype = 0.0
@@ -245,7 +245,7 @@ Continuation:
                 Select Case kFlag
                     Case Is = -1
                         If MyW.RES.EL(i) <= ZSR Then 'this check should be unecessary, but we may want to skip projecting lines in unexcavated soils
-                            tempKx = SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(i), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
+                            tempKx = ModMain.SoilAt_XYZ(MyN, MyW.RES.x, MyW.RES.EL(i), ST, MyB, P3.Soils, tempUserCode, False, DS, False, False, False, P3).Kx
                             If tempKx < limK Then
                                 'consider this impervious context
                                 Wtype = 0.0
@@ -438,7 +438,7 @@ Continuation2:
         Try
             ' Wall height runs from the ground surface to the wall tip (Top - L), with a minimum
             ' of 1 unless the user supplies a custom height.
-            Hwall = Y_Surface(MyW.x, ST) - (MyW.RES.Top - MyW.RES.L)
+            Hwall = ModMain.Y_Surface(MyW.x, ST) - (MyW.RES.Top - MyW.RES.L)
             Hwall = Math.Max(Hwall, 1)
             'if user wants to custom-define Hwall...
             If ST.EQ_UseCustomHwall Then Hwall = ST.EQ_Hwall

@@ -661,7 +661,7 @@ Sub GetFirstCountrySettings(ByVal CountryCase As Integer, ByRef OptModifyUnits A
                 ' Unit cases are 1-based here but passed zero-based, and conversion runs only when
                 ' the target differs from the current system. For UnitCase 1 against current
                 ' system 2, the call converts from 1 to 0.
-                ModifyUnitsNew(MOD_3D_Project.GeneralInfo().UnitSystem - 1, UnitCase - 1, UnitConvert, True, MOD_3D_Project.DesignSections, True)
+                ModMain.ModifyUnitsNew(MOD_3D_Project.GeneralInfo().UnitSystem - 1, UnitCase - 1, UnitConvert, True, MOD_3D_Project.DesignSections, True)
             End If
 
         End If

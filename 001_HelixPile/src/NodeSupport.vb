@@ -51,7 +51,7 @@ Module NodeSupport
         Public Const HorLevel2 As Integer = 2
         Public Sub New(ByVal OptSetTag As Boolean)
             ID = ""
-            If OptSetTag Then SetTag(Project3D.ANCHOR_TAG)
+            If OptSetTag Then SetTag(CountryLookup.Project3D.ANCHOR_TAG)
         End Sub
         Public Sub SetTag(ByRef itag As Integer)
             TAG = "" & itag
@@ -152,22 +152,22 @@ Module NodeSupport
         End Function
         Public Sub FromString(ByRef org As String, ByRef DataCount As Integer, ByRef APP_VERSION As Double, ByRef ss As String)
 
-            ID = GetTextToCharNew(org, DataCount, CNT_SPACE) '' 0
-            Length = GetTextToCharNew(org, DataCount, ss) '' 1
-            FixityMode = GetTextToCharNew(org, DataCount, ss) '' 2
-            UseVerticalSpringStiffness = GetTextToCharNew(org, DataCount, ss) '' 3
-            Kvert = GetTextToCharNew(org, DataCount, ss) '' 4
+            ID = UnitConversions.GetTextToCharNew(org, DataCount, CNT_SPACE) '' 0
+            Length = UnitConversions.GetTextToCharNew(org, DataCount, ss) '' 1
+            FixityMode = UnitConversions.GetTextToCharNew(org, DataCount, ss) '' 2
+            UseVerticalSpringStiffness = UnitConversions.GetTextToCharNew(org, DataCount, ss) '' 3
+            Kvert = UnitConversions.GetTextToCharNew(org, DataCount, ss) '' 4
 
-            POS.X = GetTextToCharNew(org, DataCount, ss) '' 5
-            POS.Y = GetTextToCharNew(org, DataCount, ss) '' 6
-            POS.Z = GetTextToCharNew(org, DataCount, ss) '' 7
-            VERT_POS = GetTextToCharNew(org, DataCount, ss) '' 8
-            HOR_POS = GetTextToCharNew(org, DataCount, CNT_SPACE) '' 9
+            POS.X = UnitConversions.GetTextToCharNew(org, DataCount, ss) '' 5
+            POS.Y = UnitConversions.GetTextToCharNew(org, DataCount, ss) '' 6
+            POS.Z = UnitConversions.GetTextToCharNew(org, DataCount, ss) '' 7
+            VERT_POS = UnitConversions.GetTextToCharNew(org, DataCount, ss) '' 8
+            HOR_POS = UnitConversions.GetTextToCharNew(org, DataCount, CNT_SPACE) '' 9
 
             If APP_VERSION >= EXPORT_TAG Then
-                TAG = GetTextToCharNew(org, DataCount, CNT_SPACE) '' 10
+                TAG = UnitConversions.GetTextToCharNew(org, DataCount, CNT_SPACE) '' 10
             Else
-                Me.SetTag(Project3D.ANCHOR_TAG)
+                Me.SetTag(CountryLookup.Project3D.ANCHOR_TAG)
             End If
         End Sub
 

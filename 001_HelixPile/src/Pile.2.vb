@@ -52,7 +52,7 @@ Partial Module MOD_PileClass
 
                 totalNumberOVertexes = listselectedPoints.Count
 
-                Dim baseSection As Object = NonHelicalSections(MyPile.Li(i).NonHelicalIndex)
+                Dim baseSection As Object = ModMain.NonHelicalSections(MyPile.Li(i).NonHelicalIndex)
                 ' Called before the counts below are read, because every buffer is sized from
                 ' them.
                 baseSection.adjustNumVertexes()

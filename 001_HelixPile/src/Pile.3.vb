@@ -526,10 +526,10 @@ Partial Module MOD_PileClass
             Else
                 ' Returns -1 for non-helical piles. Otherwise it is the upper bound of MyPlates,
                 ' plus one with an external RC. For example, MyPlates(0..3) gives 3, or 4 with RC.
-                If HelicalAnchors(MyPile.Index).HasExternalRC Then
-                    Return HelicalAnchors(MyPile.Index).MyPlates.GetUpperBound(0) + 1
+                If ModMain.HelicalAnchors(MyPile.Index).HasExternalRC Then
+                    Return ModMain.HelicalAnchors(MyPile.Index).MyPlates.GetUpperBound(0) + 1
                 Else
-                    Return HelicalAnchors(MyPile.Index).MyPlates.GetUpperBound(0)
+                    Return ModMain.HelicalAnchors(MyPile.Index).MyPlates.GetUpperBound(0)
 
                 End If
             End If

@@ -39,10 +39,10 @@ Partial Module MOD_PileSettlementAnalysis
             is_SPT_Used_4_Su = False
 
             'find soil at plate
-            s = SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
+            s = ModMain.SoilAt_XYZ(MyN, P.X, P.Z, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
             ' Layer OCR replaces the soil OCR only when a layer index above zero exists at the
             ' plate.
-            If LayerAt_XYZ(MyN, P.X, P.Z, DS1.Stages(MyN), MyB, DS1, UseCustomLineMode) > 0 Then s.OCR = LayerOCR_At_XYZ(MyN, P.X, P.Z, DS1.Stages(MyN), MyB, DS1, UseCustomLineMode)
+            If ModMain.LayerAt_XYZ(MyN, P.X, P.Z, DS1.Stages(MyN), MyB, DS1, UseCustomLineMode) > 0 Then s.OCR = ModMain.LayerOCR_At_XYZ(MyN, P.X, P.Z, DS1.Stages(MyN), MyB, DS1, UseCustomLineMode)
             'adjust Su
             If DS1.SuProfileTags.Count > 0 Then 'look for su profiles
                 ' Su averaging applies only to undrained fine-grained soil. Other soils at the
@@ -56,7 +56,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' undrained fine-grained. So SL holds the plate value plus up to two more.
                     For I1 = 1 To 2
                         Dim P_El = P.Z - D_P
-                        Dim s1 = SoilAt_XYZ(MyN, P.X, P_El, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
+                        Dim s1 = ModMain.SoilAt_XYZ(MyN, P.X, P_El, DS1, MyB, MySoils, tempUserCode, False, UseCustomLineMode, False, False, P3)
 
                         If s1.SoilType = MODsoils.SoilTypes.FineGrained_Undrained Then
                             SL.Add(s1.c)
@@ -72,16 +72,16 @@ Partial Module MOD_PileSettlementAnalysis
             End If
             ' Pore pressure and water-table elevation are found first because SVE needs both to
             ' give effective stress at the plate.
-            ERplateWT = Water_UatXYZ(MyN, DS1, P.X, P.Z, 0, DS1.ProjectInfo)
-            ERplateWTEL = Water_EL(MyN, P.X, DS1, WaterFlag)
-            ERplate = SVE(MyN, P.X, P.Z, ERplateWTEL, ERplateWT, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, SoilCodes(0), False, P3)
+            ERplateWT = MODwater.Water_UatXYZ(MyN, DS1, P.X, P.Z, 0, DS1.ProjectInfo)
+            ERplateWTEL = MODwater.Water_EL(MyN, P.X, DS1, WaterFlag)
+            ERplate = ModMain.SVE(MyN, P.X, P.Z, ERplateWTEL, ERplateWT, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, SoilCodes(0), False, P3)
 
             '2. COMPUTE VERTICAL EFFECTIVE STRESS AT PILE PLATE
-            MyXL.Add_SimpleEqual("Water table EL", "GWT", Math.Round(ERplateWTEL, 3), Project3D.GeneralInfo.UnitL)
-            MyXL.Add_SimpleEqual("Water pressure u", "", Math.Round(ERplateWT, 3), Project3D.GeneralInfo.UnitS)
+            MyXL.Add_SimpleEqual("Water table EL", "GWT", Math.Round(ERplateWTEL, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitL)
+            MyXL.Add_SimpleEqual("Water pressure u", "", Math.Round(ERplateWT, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
             ' A failed report line only shows a message and does not stop the calculation.
             Try
-                MyXL.Add_SimpleEqual("Effective stress at plate " & GREEK_Sigma, "ve", Math.Round(ERplate, 3), Project3D.GeneralInfo.UnitS)
+                MyXL.Add_SimpleEqual("Effective stress at plate " & GREEK_Sigma, "ve", Math.Round(ERplate, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
             Catch ex As Exception
                 MsgBox(ex.ToString)
             End Try
@@ -91,7 +91,7 @@ Partial Module MOD_PileSettlementAnalysis
             If DS1.SPTindex >= 0 Then
                 ' Depth below the ground surface, floored at zero so a plate above grade reads the
                 ' surface value.
-                Dim y = Y_SurfaceGeneral(0, P.X, DS1) : y = y - P.Z 'depth below surface
+                Dim y = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : y = y - P.Z 'depth below surface
                 y = Math.Max(y, 0)
                 Dim Di = P.D * DS1.ProjectInfo.ConvDX / 2
                 ' Averages three SPT readings: at the plate, half a diameter below, and one
@@ -103,7 +103,7 @@ Partial Module MOD_PileSettlementAnalysis
             'estimate OCR from SPT
             If (HA.Soil_EstimateOCR_FromSPT And DS1.SPTindex >= 0) AndAlso (s.SoilType = 0 Or s.SoilType = 2 Or s.SoilType = 3) Then
                 If P3.SPT_Records(DS1.SPTindex).DP IsNot Nothing Then
-                    Dim el_at_in = Y_SurfaceGeneral(0, P.X, DS1) : el_at_in -= P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
+                    Dim el_at_in = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at_in -= P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
                     s.OCR = P3.SPT_Records(DS1.SPTindex).SetOCRatElevation(el_at_in, s, ERplate, SPTavgPlateTip, ERplate) 'passing average n-spt at plate.
                 End If
 
@@ -128,7 +128,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
                     If is_Clay_drained = True Then
-                        Dim el_at = Y_SurfaceGeneral(0, P.X, DS1) : el_at -= P.Z : el_at = (Math.Max(el_at, 0)) 'ground elevation minus plate elevation
+                        Dim el_at = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at -= P.Z : el_at = (Math.Max(el_at, 0)) 'ground elevation minus plate elevation
                         s.c = P3.SPT_Records(DS1.SPTindex).SetUndrainedStrengthAtElevation(el_at, s, ERplate, tempUserCode, MyXL)
                         s.c *= convF
                         ' Tells the report section below to skip printing c, since the SPT routine
@@ -140,7 +140,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
             'estimate friction angle using N-SPT
             If HA.SoilFrictionFromSPT > 0 And s.SoilType <> MODsoils.SoilTypes.FineGrained_Undrained And DS1.SPTindex >= 0 Then
-                Dim el_at_in = Y_SurfaceGeneral(0, P.X, DS1) : el_at_in = el_at_in - P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
+                Dim el_at_in = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at_in = el_at_in - P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
                 ' Besides the angle, this call fills vv, ss and FRspt. FRspt is then passed on for
                 ' effective cohesion.
                 s.FR = P3.SPT_Records(DS1.SPTindex).SetFrictionAtElevation(el_at_in, s, ERplate, tempUserCode, HA.SoilFrictionFromSPT, False, DS1.ProjectInfo, MyXL, vv, ss, FRspt, HA.Shaft_Friction_Method)
@@ -150,7 +150,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
             'estimate friction angle and Su from CPT
             If P3.CPTlogs.Count > 0 And DS1.CPTindex >= 0 And HA.CPT_EstTipProperties Then
-                Dim el_at_in = Y_SurfaceGeneral(0, P.X, DS1) : el_at_in -= P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
+                Dim el_at_in = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at_in -= P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
                 ' The CPT averaging window runs from the plate down to two plate diameters,
                 ' converted by ConvDX.
                 Dim el_at_Out As Double = el_at_in + P.D * DS1.ProjectInfo.ConvDX * 2
@@ -198,14 +198,14 @@ Partial Module MOD_PileSettlementAnalysis
 
             If is_SPT_Used_4_Su = False Then
                 If s.SoilType <> MODsoils.SoilTypes.FineGrained_Undrained Then
-                    MyXL.Add_SimpleEqual("Effective cohesion c", "", Math.Round(c, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitS)
+                    MyXL.Add_SimpleEqual("Effective cohesion c", "", Math.Round(c, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
                 Else
                     ' A fine-grained soil with a friction angle above zero is reported as drained
                     ' clay with effective cohesion.
                     If s.FR > 0 Then 'drained in plate analysis
-                        MyXL.Add_SimpleEqual("Effective cohesion c", "", Math.Round(c, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitS & " (drained clay)")
+                        MyXL.Add_SimpleEqual("Effective cohesion c", "", Math.Round(c, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (drained clay)")
                     Else
-                        MyXL.Add_SimpleEqual("Undrained shear strength S", "u", Math.Round(c, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitS & " (undrained clay)")
+                        MyXL.Add_SimpleEqual("Undrained shear strength S", "u", Math.Round(c, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (undrained clay)")
                     End If
                 End If
             End If
@@ -222,7 +222,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             End Try
 
-            P.Esoil(MyN) = SoilModel_ReturnE(s, ERplate, False)
+            P.Esoil(MyN) = MODsoils.SoilModel_ReturnE(s, ERplate, False)
             P.Gsoil(MyN) = P.Esoil(MyN) / (2 * (1 + s.v))
 
             ' Formulation 6 takes the user bearing value from the soil directly. Nq is never set
@@ -252,7 +252,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' qFactor stays 1 in every case and multiplies only the overburden term.
                 qFactor = 1
                 If HA.Soil_EstimateE_FromSPT = True And DS1.SPTindex >= 0 Then
-                    Dim el_at = Y_SurfaceGeneral(0, P.X, DS1) : el_at -= P.Z : el_at = (Math.Max(el_at, 0)) 'ground elevation minus plate elevation
+                    Dim el_at = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at -= P.Z : el_at = (Math.Max(el_at, 0)) 'ground elevation minus plate elevation
                     ' Soil type 5 is handled as rock below, so its E is left at the soil-model
                     ' value.
                     If s.SoilType <> 5 Then 'don't alter for rock cases
@@ -264,7 +264,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' CPT E is used only when the SPT-for-E option is on. Because it runs after
                     ' the SPT step, CPT wins when both exist.
                     If HA.Soil_EstimateE_FromSPT = True Then  'only if the user selects the SPT for e
-                        Dim el_at_in = Y_SurfaceGeneral(0, P.X, DS1) : el_at_in -= P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
+                        Dim el_at_in = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : el_at_in -= P.Z : el_at_in = (Math.Max(el_at_in, 0)) 'ground elevation minus plate elevation
                         Dim el_at_Out As Double = el_at_in + P.D * DS1.ProjectInfo.ConvDX * 2
 
                         If P3.CPTlogs(DS1.CPTindex).FindAverageE(el_at_in, el_at_Out, Eav) Then
@@ -279,11 +279,11 @@ Partial Module MOD_PileSettlementAnalysis
                 ' P.V_SVE.
                 If HA.UseLimitingEffectiveStress = True Then
                     ERplate = Math.Min(ERplate, HA.LimitSVE)
-                    MyXL.Add_SimpleEqual("Limiting vertical stress defined as: " & GREEK_Sigma, "ve.max", (Math.Round(HA.LimitSVE, 3)), Project3D.GeneralInfo.UnitS)
+                    MyXL.Add_SimpleEqual("Limiting vertical stress defined as: " & GREEK_Sigma, "ve.max", (Math.Round(HA.LimitSVE, 3)), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
 
                 End If
 
-                MyXL.Add_SimpleEqual("Effective stress at plate " & GREEK_Sigma, "ve.calc", Math.Round(ERplate, 3), Project3D.GeneralInfo.UnitS)
+                MyXL.Add_SimpleEqual("Effective stress at plate " & GREEK_Sigma, "ve.calc", Math.Round(ERplate, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
 
                 'compute Ngamma
                 Ngamma = (Nq - 1) * Math.Tan(1.4 * FR)
@@ -321,9 +321,9 @@ Partial Module MOD_PileSettlementAnalysis
                 ' weight (total minus water).
                 If P.Z <= ERplateWTEL Then 'plate below water table
                     gamma_cap = (s.gt - DS1.Water.g)
-                    MyXL.Add_TwoParameterSubtract(GREEK_GAMMA, "soil", GREEK_GAMMA, "total", GREEK_GAMMA, "water", Math.Round(gamma_cap, 3), Project3D.GeneralInfo.UnitDS)
+                    MyXL.Add_TwoParameterSubtract(GREEK_GAMMA, "soil", GREEK_GAMMA, "total", GREEK_GAMMA, "water", Math.Round(gamma_cap, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitDS)
                 Else
-                    MyXL.Add_SimpleEqual(GREEK_GAMMA, "soil", Math.Round(gamma_cap, 3), Project3D.GeneralInfo.UnitDS & " (moist above water table)")
+                    MyXL.Add_SimpleEqual(GREEK_GAMMA, "soil", Math.Round(gamma_cap, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitDS & " (moist above water table)")
                 End If
 
                 ' Clamped after Ngamma is computed, so Ngamma keeps the unclamped Nq. The clamp
@@ -351,7 +351,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Subs(3) = "PL"
                         Txt(4) = "N"
                         Subs(4) = GREEK_GAMMA
-                        MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitS & " (General bearing capacity eq)")
+                        MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (General bearing capacity eq)")
                     Case 1
                         ' This form uses Nq rather than (Nq - 1) and has no width (gamma) term.
                         a = 9 * c + qFactor * Nq * ERplate
@@ -360,7 +360,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Subs(0) = "q"
                         Txt(1) = GREEK_Sigma
                         Subs(1) = "ve.calc"
-                        MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitS & " (General Helicap)")
+                        MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (General Helicap)")
                     Case 2
                         If FR = 0 Then
                             MyXL.Add_SimpleEqual("Set N", "q", 0, " since friction angle " & GREEK_PHI & "= 0 deg")
@@ -372,7 +372,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Subs(0) = "q"
                         Txt(1) = GREEK_Sigma
                         Subs(1) = "ve.calc"
-                        MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitS & " (General Helicap, Perko)")
+                        MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (General Helicap, Perko)")
                     Case 10
                         If FR = 0 Then
                             MyXL.Add_SimpleEqual("Set N", "q", 0, " since friction angle " & GREEK_PHI & "= 0 deg")
@@ -396,9 +396,9 @@ Partial Module MOD_PileSettlementAnalysis
                             Subs(3) = "PL"
                             Txt(4) = "N"
                             Subs(4) = GREEK_GAMMA
-                            MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitS & " (IS 2911-2010 code)")
+                            MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (IS 2911-2010 code)")
                         Else
-                            MyXL.Add_TwoParameterMultiply("q", "ult", "9", "", "c", "", Math.Round(a, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitS & " (IS 2911-2010 code undrained soils)")
+                            MyXL.Add_TwoParameterMultiply("q", "ult", "9", "", "c", "", Math.Round(a, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (IS 2911-2010 code undrained soils)")
                         End If
                     Case 3
                         If FR = 0 Then
@@ -410,14 +410,14 @@ Partial Module MOD_PileSettlementAnalysis
                         ' Embedment ratio from the pile reference point down to the plate, floored
                         ' at zero, passed in for the FHWA Nc.
                         Dim LD As Double = Math.Max((SP.Z - P.Z) * MOD_3D_Project.GeneralInfo.ConvLD / P.D, 0)
-                        Nc = CFA.FHWA_Nc(P.Esoil(MyN), c, LD, Project3D.GeneralInfo)
+                        Nc = CFA.FHWA_Nc(P.Esoil(MyN), c, LD, MOD_3D_Project.Project3D.GeneralInfo)
                         a = Nc * c + qFactor * Nq * ERplate
                         Dim Txt(1), Subs(1), Pre(1), Post(1) As String
                         Txt(0) = Math.Round(Nc, 3) & " c + N"
                         Subs(0) = "q"
                         Txt(1) = GREEK_Sigma
                         Subs(1) = "ve.calc"
-                        MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitS & " (FHWA GEC8 - CFA Piles)")
+                        MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (FHWA GEC8 - CFA Piles)")
                     Case 4
                         If FR = 0 Then
                             MyXL.Add_SimpleEqual("Set N", "q", 0, " since friction angle " & GREEK_PHI & "= 0 deg")
@@ -429,17 +429,17 @@ Partial Module MOD_PileSettlementAnalysis
                         ' c, Nq and stress.
                         If P.MySL(MyN).SoilType = 5 And HA.DrilledPile_QRockMethod = 1 Then
                             a = HA.DrilledPile_NcrRock * P.MySL(MyN).RockQu
-                            MyXL.Add_TwoParameterMultiply("q", "ult", "N", "cr*", "Q", "u.rock", Math.Round(a, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " FHWA-GEC10 for rock based on comp. strength", Math.Round(HA.DrilledPile_NcrRock, 3), Math.Round(P.MySL(MyN).RockQu, 3) & MOD_3D_Project.GeneralInfo.UnitQ)
+                            MyXL.Add_TwoParameterMultiply("q", "ult", "N", "cr*", "Q", "u.rock", Math.Round(a, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " FHWA-GEC10 for rock based on comp. strength", Math.Round(HA.DrilledPile_NcrRock, 3), Math.Round(P.MySL(MyN).RockQu, 3) & MOD_3D_Project.GeneralInfo.UnitQ)
                         Else
                             Dim LD As Double = Math.Max((SP.Z - P.Z) * MOD_3D_Project.GeneralInfo.ConvLD / P.D, 0)
-                            Nc = Drilled.FHWA_Nc(P.Esoil(MyN), c, LD, Project3D.GeneralInfo)
+                            Nc = Drilled.FHWA_Nc(P.Esoil(MyN), c, LD, MOD_3D_Project.Project3D.GeneralInfo)
                             a = Nc * c + qFactor * Nq * ERplate
                             Dim Txt(1), Subs(1), Pre(1), Post(1) As String
                             Txt(0) = Math.Round(Nc, 3) & " c + N"
                             Subs(0) = "q"
                             Txt(1) = GREEK_Sigma
                             Subs(1) = "ve.calc"
-                            MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitS & " (FHWA GEC10)")
+                            MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (FHWA GEC10)")
                         End If
                     Case 7
                         If FR = 0 Then
@@ -450,7 +450,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim Drilled As New MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS
                         If P.MySL(MyN).SoilType = 5 And HA.DrilledPile_QRockMethod = 1 Then
                             a = HA.DrilledPile_NcrRock * P.MySL(MyN).RockQu
-                            MyXL.Add_TwoParameterMultiply("q", "ult", "N", "cr*", "Q", "u.rock", Math.Round(a, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " FHWA-GEC10 for rock based on comp. strength", Math.Round(HA.DrilledPile_NcrRock, 3), Math.Round(P.MySL(MyN).RockQu, 3) & MOD_3D_Project.GeneralInfo.UnitQ)
+                            MyXL.Add_TwoParameterMultiply("q", "ult", "N", "cr*", "Q", "u.rock", Math.Round(a, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " FHWA-GEC10 for rock based on comp. strength", Math.Round(HA.DrilledPile_NcrRock, 3), Math.Round(P.MySL(MyN).RockQu, 3) & MOD_3D_Project.GeneralInfo.UnitQ)
                         Else
                             Dim UseNc As Boolean = True
                             ' Order matters here: the SPT tip value is tried first, a clay value
@@ -466,7 +466,7 @@ Partial Module MOD_PileSettlementAnalysis
                                             ' Blow count corrected to 60% energy. Example: N = 20
                                             ' at 75 efficiency gives N60 = 25.
                                             Dim N60 As Double = P.MyNSPT(MyN) * P3.SPT_Records(DS1.SPTindex).nEfficiency / 60
-                                            Dim qTip As Double = Drilled.FHWA_1999_TipResistanceSPT(N60, ERplate, P.MySL(MyN), Project3D.GeneralInfo)
+                                            Dim qTip As Double = Drilled.FHWA_1999_TipResistanceSPT(N60, ERplate, P.MySL(MyN), MOD_3D_Project.Project3D.GeneralInfo)
                                             If qTip > 0 Then
                                                 a = qTip
                                                 UseNc = False
@@ -478,7 +478,7 @@ Partial Module MOD_PileSettlementAnalysis
                             ' exactly zero keeps the SPT and clay paths exclusive.
                             If (P.MySL(MyN).SoilType = 1 Or P.MySL(MyN).SoilType = 2) AndAlso P.MySL(MyN).FR = 0 Then
                                 Dim LDclay As Double = Math.Max((SP.Z - P.Z) * MOD_3D_Project.GeneralInfo.ConvLD / P.D, 0)
-                                Dim qTipClay As Double = Drilled.FHWA_1999_qtipClays(LDclay, P.MySL(MyN).c, Project3D.GeneralInfo)
+                                Dim qTipClay As Double = Drilled.FHWA_1999_qtipClays(LDclay, P.MySL(MyN).c, MOD_3D_Project.Project3D.GeneralInfo)
                                 If qTipClay > 0 Then
                                     a = qTipClay
                                     UseNc = False
@@ -486,14 +486,14 @@ Partial Module MOD_PileSettlementAnalysis
                             End If
                             If UseNc Then
                                 Dim LD As Double = Math.Max((SP.Z - P.Z) * MOD_3D_Project.GeneralInfo.ConvLD / P.D, 0)
-                                Nc = Drilled.FHWA_Nc(P.Esoil(MyN), c, LD, Project3D.GeneralInfo)
+                                Nc = Drilled.FHWA_Nc(P.Esoil(MyN), c, LD, MOD_3D_Project.Project3D.GeneralInfo)
                                 a = Nc * c + qFactor * Nq * ERplate
                                 Dim Txt(1), Subs(1), Pre(1), Post(1) As String
                                 Txt(0) = Math.Round(Nc, 3) & " c + N"
                                 Subs(0) = "q"
                                 Txt(1) = GREEK_Sigma
                                 Subs(1) = "ve.calc"
-                                MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitS & " (FHWA 1999-O Neil-Reese)")
+                                MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (FHWA 1999-O Neil-Reese)")
                             End If
                         End If
                     Case 5
@@ -521,7 +521,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Case 8
                         ' Embedment depth below the ground surface, floored at zero, used with the
                         ' plate width in the depth factor.
-                        Dim Dpl = Y_SurfaceGeneral(0, P.X, DS1) : Dpl -= P.Z : Dpl = Math.Max(Dpl, 0)
+                        Dim Dpl = ModMain.Y_SurfaceGeneral(0, P.X, DS1) : Dpl -= P.Z : Dpl = Math.Max(Dpl, 0)
                         Dim Bpl As Double = P.D * DS1.ProjectInfo.ConvDX
                         MyXL.Add_SimpleEqual("D", "", Math.Round(Dpl, 3), DS1.ProjectInfo.UnitL & " depth for bearing calculation.")
                         ' 5.14 is the Nc used when the friction angle is zero.
@@ -559,7 +559,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Subs(3) = "PL"
                         Txt(4) = "N"
                         Subs(4) = GREEK_GAMMA
-                        MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitS & " (General eq.)")
+                        MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (General eq.)")
                     Case 9
                         If FR = 0 Then
                             MyXL.Add_SimpleEqual("Set N", "q", 0, " since friction angle " & GREEK_PHI & "= 0 deg")
@@ -572,24 +572,24 @@ Partial Module MOD_PileSettlementAnalysis
                             Dim Caltrans As New MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS
                             Dim LayerIndex As Integer = ModBorings.LayerIndexAtEL(MyB, P.Z)
                             LayerIndex = Math.Max(LayerIndex, 1)
-                            Dim ySurface As Double = Y_SurfaceGeneral(0, P.X, DS1)
+                            Dim ySurface As Double = ModMain.Y_SurfaceGeneral(0, P.X, DS1)
                             Dim zBase As Double = Math.Min(MyB.EL(LayerIndex), ySurface) - P.Z
                             zBase = Math.Max(zBase, 0)
-                            MyXL.Add_SimpleEqual("Z", "base", Math.Round(zBase, 3), Project3D.GeneralInfo.UnitL & " embedment into base clay layer")
-                            a = Caltrans.CALTRANS8_Qu_Clays(c, zBase, P.D, Project3D.GeneralInfo, MyXL)
+                            MyXL.Add_SimpleEqual("Z", "base", Math.Round(zBase, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitL & " embedment into base clay layer")
+                            a = Caltrans.CALTRANS8_Qu_Clays(c, zBase, P.D, MOD_3D_Project.Project3D.GeneralInfo, MyXL)
                         ElseIf P.MySL(MyN).SoilType = 5 And HA.DrilledPile_QRockMethod = 1 Then
                             a = HA.DrilledPile_NcrRock * P.MySL(MyN).RockQu
-                            MyXL.Add_TwoParameterMultiply("q", "ult", "N", "cr*", "Q", "u.rock", Math.Round(a, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitF & " FHWA-GEC10 for rock based on comp. strength", Math.Round(HA.DrilledPile_NcrRock, 3), Math.Round(P.MySL(MyN).RockQu, 3) & MOD_3D_Project.GeneralInfo.UnitQ)
+                            MyXL.Add_TwoParameterMultiply("q", "ult", "N", "cr*", "Q", "u.rock", Math.Round(a, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitF & " FHWA-GEC10 for rock based on comp. strength", Math.Round(HA.DrilledPile_NcrRock, 3), Math.Round(P.MySL(MyN).RockQu, 3) & MOD_3D_Project.GeneralInfo.UnitQ)
                         Else
                             Dim LD As Double = Math.Max((SP.Z - P.Z) * MOD_3D_Project.GeneralInfo.ConvLD / P.D, 0)
-                            Nc = Drilled.FHWA_Nc(P.Esoil(MyN), c, LD, Project3D.GeneralInfo)
+                            Nc = Drilled.FHWA_Nc(P.Esoil(MyN), c, LD, MOD_3D_Project.Project3D.GeneralInfo)
                             a = Nc * c + qFactor * Nq * ERplate
                             Dim Txt(1), Subs(1), Pre(1), Post(1) As String
                             Txt(0) = Math.Round(Nc, 3) & " c + N"
                             Subs(0) = "q"
                             Txt(1) = GREEK_Sigma
                             Subs(1) = "ve.calc"
-                            MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, Project3D.GeneralInfo.RoundF), Project3D.GeneralInfo.UnitS & " (FHWA GEC10)")
+                            MyXL.Add_MergeGeneric("q", "ult", Pre, Txt, Subs, Post, Math.Round(a, MOD_3D_Project.Project3D.GeneralInfo.RoundF), MOD_3D_Project.Project3D.GeneralInfo.UnitS & " (FHWA GEC10)")
                         End If
                 End Select
 
@@ -599,16 +599,16 @@ Partial Module MOD_PileSettlementAnalysis
                     ' divided by convL.
                     Dim qMax As Double = gamma_cap * HA.LimitFactorBearingDgamma * (Nq - 1) * P.D / convL
                     MyXL.Add_SimpleText("User has selected To limit bearing capacity according To:")
-                    MyXL.Add_ThreeParameterMerge("q", "max", GREEK_GAMMA, "soil", "", "", "", HA.LimitFactorBearingDgamma & "(N", "q", "", "", "-1) D", "PL", "", "", Math.Round(qMax, 3), Project3D.GeneralInfo.UnitS)
+                    MyXL.Add_ThreeParameterMerge("q", "max", GREEK_GAMMA, "soil", "", "", "", HA.LimitFactorBearingDgamma & "(N", "q", "", "", "-1) D", "PL", "", "", Math.Round(qMax, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
                     a = Math.Min(a, qMax)
-                    MyXL.Add_SimpleEqual("q", "ult", Math.Round(a, 3), Project3D.GeneralInfo.UnitS)
+                    MyXL.Add_SimpleEqual("q", "ult", Math.Round(a, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitS)
                 End If
             End If
 
             'ultimate plate capacity
             qUnit = a
             a *= P.Ah
-            MyXL.Add_TwoParameterMultiply("Q", "ult", "q", "ult", "A", "pl", Math.Round(a, 3), Project3D.GeneralInfo.UnitF, Math.Round(qUnit, 3) & MOD_3D_Project.GeneralInfo.UnitS, Math.Round(P.Ah, 3) & MOD_3D_Project.GeneralInfo.UnitL & "2")
+            MyXL.Add_TwoParameterMultiply("Q", "ult", "q", "ult", "A", "pl", Math.Round(a, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitF, Math.Round(qUnit, 3) & MOD_3D_Project.GeneralInfo.UnitS, Math.Round(P.Ah, 3) & MOD_3D_Project.GeneralInfo.UnitL & "2")
             ' Stored per stage: phi in degrees, c in calculation units, Nq after clamping or
             ' zeroing, and effective stress after any limit.
             P.PHI(MyN) = Math.Round(FR * 180 / Math.PI, 3)
@@ -621,11 +621,11 @@ Partial Module MOD_PileSettlementAnalysis
             ' negative result keeps the earlier capacity.
             If HA.BearingCapEquation = 8 Then
                 If P.MySL(MyN).SoilType = 5 Then
-                    Dim qRock As Double = MOD_TexasDotPiles.TXDOTpileCap.Fb_RockSalman2024FromQu(P.MySL(MyN), P.MySL(MyN).RQD, P.MySL(MyN).REC, Project3D.GeneralInfo, MyXL, HA.SalmanDontLimitTCPto2INCH)
+                    Dim qRock As Double = MOD_TexasDotPiles.TXDOTpileCap.Fb_RockSalman2024FromQu(P.MySL(MyN), P.MySL(MyN).RQD, P.MySL(MyN).REC, MOD_3D_Project.Project3D.GeneralInfo, MyXL, HA.SalmanDontLimitTCPto2INCH)
                     If qRock >= 0 Then
                         MyXL.Add_SimpleText("Tip resistance set from Salman 2024 based on RQD, REC, MC from soil type dialog properties.")
                         a = qRock * P.Ah
-                        MyXL.Add_TwoParameterMultiply("Q", "ult", "q", "ult.Salman24", "A", "pl", Math.Round(a, 3), Project3D.GeneralInfo.UnitF, Math.Round(qRock, 3) & MOD_3D_Project.GeneralInfo.UnitS, Math.Round(P.Ah, 3) & MOD_3D_Project.GeneralInfo.UnitL & "2")
+                        MyXL.Add_TwoParameterMultiply("Q", "ult", "q", "ult.Salman24", "A", "pl", Math.Round(a, 3), MOD_3D_Project.Project3D.GeneralInfo.UnitF, Math.Round(qRock, 3) & MOD_3D_Project.GeneralInfo.UnitS, Math.Round(P.Ah, 3) & MOD_3D_Project.GeneralInfo.UnitL & "2")
                     Else
                         MyXL.Add_SimpleText("Tip resistance-Salman 2024 did not produce a result because data is missing or rock type is not applicable.")
                     End If

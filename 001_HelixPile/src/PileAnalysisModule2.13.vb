@@ -22,35 +22,35 @@ Partial Module PileAnalysisModule2
                 FileUtilities.DefaultLog.WriteMSG("Waiting for analysis results " & analysisname & ".$de to be completed before extraction of results.")
                 pwd40 = BinaryResources.GetFloat(26)
                 pwd10 = BinaryResources.GetFloat(30)
-                WaitFileToOpen(analysisname & ".$de", pwd40, pwd10)
+                UnitConversions.WaitFileToOpen(analysisname & ".$de", pwd40, pwd10)
                 AddFile = analysisname & ".$de"
                 pwd10 = BinaryResources.GetFloat(26)
                 pwd40 = BinaryResources.GetFloat(30)
-                WaitIfFileExists(AddFile, pwd10, pwd40)
-                getDisplacements(analysisname, ppp, theta)
+                UnitConversions.WaitIfFileExists(AddFile, pwd10, pwd40)
+                AnalysisFileIO.getDisplacements(analysisname, ppp, theta)
 
                 'py results
                 FileUtilities.DefaultLog.WriteMSG("Waiting for analysis results " & analysisname & ".FHP to be completed before extraction of results.")
                 pwd40 = BinaryResources.GetFloat(26)
                 pwd10 = BinaryResources.GetFloat(30)
-                WaitFileToOpen(analysisname & ".FHP", pwd40, pwd10)
+                UnitConversions.WaitFileToOpen(analysisname & ".FHP", pwd40, pwd10)
                 AddFile = analysisname & ".FHP"
                 pwd10 = BinaryResources.GetFloat(26)
                 pwd40 = BinaryResources.GetFloat(30)
-                WaitIfFileExists(AddFile, pwd10, pwd40)
-                getPYstress(analysisname, ppp, Nodes)
+                UnitConversions.WaitIfFileExists(AddFile, pwd10, pwd40)
+                AnalysisFileIO.getPYstress(analysisname, ppp, Nodes)
 
                 'pile results
                 FileUtilities.DefaultLog.WriteMSG("Waiting for analysis results " & analysisname & ".SOI to be completed before extraction of results.")
                 pwd40 = BinaryResources.GetFloat(26)
                 pwd10 = BinaryResources.GetFloat(30)
-                WaitFileToOpen(analysisname & ".SOI", pwd40, pwd10)
+                UnitConversions.WaitFileToOpen(analysisname & ".SOI", pwd40, pwd10)
                 AddFile = analysisname & ".SOI"
                 pwd10 = BinaryResources.GetFloat(26)
                 pwd40 = BinaryResources.GetFloat(30)
-                WaitIfFileExists(AddFile, pwd10, pwd40)
+                UnitConversions.WaitIfFileExists(AddFile, pwd10, pwd40)
 
-                getPileStress(analysisname, ppp)
+                AnalysisFileIO.getPileStress(analysisname, ppp)
                 If ShowHints = False Then
                     My.Computer.FileSystem.DeleteFile(analysisname & ".$de")
                     My.Computer.FileSystem.DeleteFile(analysisname & ".FHP")
@@ -62,24 +62,24 @@ Partial Module PileAnalysisModule2
                 FileUtilities.DefaultLog.WriteMSG("Waiting for analysis results " & analysisname & ".dt to be completed before extraction of results.")
                 pwd40 = BinaryResources.GetFloat(26)
                 pwd10 = BinaryResources.GetFloat(30)
-                WaitFileToOpen(analysisname & ".$dt", pwd40, pwd10)
+                UnitConversions.WaitFileToOpen(analysisname & ".$dt", pwd40, pwd10)
                 AddFile = analysisname & ".$dt"
                 pwd10 = BinaryResources.GetFloat(26)
                 pwd40 = BinaryResources.GetFloat(30)
-                WaitIfFileExists(AddFile, pwd10, pwd40)
+                UnitConversions.WaitIfFileExists(AddFile, pwd10, pwd40)
 
                 FileUtilities.DefaultLog.WriteMSG("Waiting for analysis results " & analysisname & ".SOI to be completed before extraction of results.")
 
                 AddFile = analysisname & "_" & CStr(Dyn_FY.Length) & ".$si"
                 pwd40 = BinaryResources.GetFloat(58)
                 pwd10 = BinaryResources.GetFloat(26)
-                WaitFileToOpen(AddFile, pwd10, pwd40)
+                UnitConversions.WaitFileToOpen(AddFile, pwd10, pwd40)
                 AddFile = analysisname & "_" & CStr(Dyn_FY.Length) & ".$si"
                 pwd10 = BinaryResources.GetFloat(26)
                 pwd40 = BinaryResources.GetFloat(58)
-                WaitIfFileExists(AddFile, pwd10, pwd40)
+                UnitConversions.WaitIfFileExists(AddFile, pwd10, pwd40)
 
-                getPushoverFY(analysisname, Dyn_FY, BinaryResources.GetInt(1))
+                AnalysisFileIO.getPushoverFY(analysisname, Dyn_FY, BinaryResources.GetInt(1))
 
                 If ShowHints = False Then
                     For i As Integer = BinaryResources.GetInt(0) To Dyn_FY.Length Step BinaryResources.GetInt(0)
@@ -97,22 +97,22 @@ Partial Module PileAnalysisModule2
             If Me.PrimaryResults.AnalysisType = 0 Then
 
                 'go displacements
-                WaitFileToOpen(analysisname & ".ssd", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                UnitConversions.WaitFileToOpen(analysisname & ".ssd", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
                 AddFile = analysisname & ".ssd"
-                WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
-                getDisplacements3dsingle(analysisname, ppp, theta)
+                UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                AnalysisFileIO.getDisplacements3dsingle(analysisname, ppp, theta)
 
                 'get py
-                WaitFileToOpen(analysisname & ".$p4", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                UnitConversions.WaitFileToOpen(analysisname & ".$p4", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
                 AddFile = analysisname & ".$p4"
-                WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
-                getPYstress3dsingle(analysisname, ppp, Nodes)
+                UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                AnalysisFileIO.getPYstress3dsingle(analysisname, ppp, Nodes)
 
                 'get pile
-                WaitFileToOpen(analysisname & ".$si", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                UnitConversions.WaitFileToOpen(analysisname & ".$si", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
                 AddFile = analysisname & ".$si"
-                WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
-                getPileStress3dsingle(analysisname, ppp)
+                UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                AnalysisFileIO.getPileStress3dsingle(analysisname, ppp)
 
                 updateGlobalStresses(ppp)
 
@@ -128,17 +128,17 @@ Partial Module PileAnalysisModule2
             ElseIf Me.PrimaryResults.AnalysisType = BinaryResources.GetInt(0) Then
                 FileUtilities.DefaultLog.WriteMSG("Waiting for analysis results " & analysisname & ".dt to be completed before extraction of results.")
 
-                WaitFileToOpen(analysisname & ".$dt", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                UnitConversions.WaitFileToOpen(analysisname & ".$dt", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
                 AddFile = analysisname & ".$dt"
-                WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
 
                 FileUtilities.DefaultLog.WriteMSG("Waiting for analysis results " & analysisname & ".$si to be completed before extraction of results.")
 
-                WaitFileToOpen(analysisname & "_" & CStr(Dyn_FY.Length) & ".$si", BinaryResources.GetFloat(26), BinaryResources.GetFloat(58))
+                UnitConversions.WaitFileToOpen(analysisname & "_" & CStr(Dyn_FY.Length) & ".$si", BinaryResources.GetFloat(26), BinaryResources.GetFloat(58))
                 AddFile = analysisname & "_" & CStr(Dyn_FY.Length) & ".$si"
-                WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(58))
+                UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(58))
 
-                getPushoverFY(analysisname, Dyn_FY, istep)
+                AnalysisFileIO.getPushoverFY(analysisname, Dyn_FY, istep)
 
                 If ShowHints = False Then
                     For i As Integer = BinaryResources.GetInt(0) To Dyn_FY.Length Step BinaryResources.GetInt(0)
@@ -148,22 +148,22 @@ Partial Module PileAnalysisModule2
                 End If
             ElseIf Me.PrimaryResults.AnalysisType = BinaryResources.GetInt(3) Then
                 'go displacements
-                WaitFileToOpen(analysisname & ".ssd", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                UnitConversions.WaitFileToOpen(analysisname & ".ssd", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
                 AddFile = analysisname & ".ssd"
-                WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
-                getDisplacements3dsingle(analysisname, ppp, theta)
+                UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                AnalysisFileIO.getDisplacements3dsingle(analysisname, ppp, theta)
 
                 'get py
-                WaitFileToOpen(analysisname & ".$p4", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                UnitConversions.WaitFileToOpen(analysisname & ".$p4", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
                 AddFile = analysisname & ".$p4"
-                WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
-                getPYstress3dsingle(analysisname, ppp, Nodes)
+                UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                AnalysisFileIO.getPYstress3dsingle(analysisname, ppp, Nodes)
 
                 'get pile
-                WaitFileToOpen(analysisname & ".$si", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                UnitConversions.WaitFileToOpen(analysisname & ".$si", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
                 AddFile = analysisname & ".$si"
-                WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
-                getPileStress3dsingle(analysisname, ppp)
+                UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                AnalysisFileIO.getPileStress3dsingle(analysisname, ppp)
 
                 updateGlobalStresses(ppp)
 
@@ -189,21 +189,21 @@ Partial Module PileAnalysisModule2
 
                 For i As Integer = BinaryResources.GetInt(1) To Me.PrimaryResults.DYN_N - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
 
-                    WaitFileToOpen(analysisname & "D_" & CStr(i) & ".ssd", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                    UnitConversions.WaitFileToOpen(analysisname & "D_" & CStr(i) & ".ssd", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
                     AddFile = analysisname & "D_" & CStr(i) & ".ssd"
-                    WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                    UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
 
-                    getDisplacements3dsingleDyna(analysisname, i, ppp, theta)
+                    AnalysisFileIO.getDisplacements3dsingleDyna(analysisname, i, ppp, theta)
 
-                    WaitFileToOpen(analysisname & "D_" & CStr(i) & ".$p4", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                    UnitConversions.WaitFileToOpen(analysisname & "D_" & CStr(i) & ".$p4", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
                     AddFile = analysisname & "D_" & CStr(i) & ".$p4"
-                    WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                    UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
 
-                    getPYstress3dsingleDyna(analysisname, i, ppp, Nodes)
+                    AnalysisFileIO.getPYstress3dsingleDyna(analysisname, i, ppp, Nodes)
 
-                    WaitFileToOpen(analysisname & "_" & CStr(i) & ".$si", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                    UnitConversions.WaitFileToOpen(analysisname & "_" & CStr(i) & ".$si", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
                     AddFile = analysisname & "_" & CStr(i) & ".$si"
-                    WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+                    UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
 
                     getPileStress3dsingledyna(analysisname, i, ppp)
                     updateGlobalStressesDyna(i, ppp)
@@ -222,23 +222,23 @@ Partial Module PileAnalysisModule2
 
         Public Sub analysisResultsPilegroup(ByRef pilegroupName As String, ByRef bl As PileResultCopier.StressPoint, analysisname As String, ByRef Dyn_FY() As PileResultCopier.LateralPoint)
             Dim AddFile As String
-            WaitFileToOpen(analysisname & "D_" & pilegroupName & ".ssd", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+            UnitConversions.WaitFileToOpen(analysisname & "D_" & pilegroupName & ".ssd", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
             AddFile = analysisname & "D_" & pilegroupName & ".ssd"
-            WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+            UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
 
-            getDisplacementsPilegroup(pilegroupName, analysisname, bl, theta, Me._rotationAngle)
+            AnalysisFileIO.getDisplacementsPilegroup(pilegroupName, analysisname, bl, theta, Me._rotationAngle)
 
-            WaitFileToOpen(analysisname & "D_" & pilegroupName & ".$p4", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+            UnitConversions.WaitFileToOpen(analysisname & "D_" & pilegroupName & ".$p4", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
             AddFile = analysisname & "D_" & pilegroupName & ".$p4"
-            WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+            UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
 
-            getPYstressPilegroup(pilegroupName, analysisname, bl, Nodes)
+            AnalysisFileIO.getPYstressPilegroup(pilegroupName, analysisname, bl, Nodes)
 
-            WaitFileToOpen(analysisname & "_" & pilegroupName & ".$si", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+            UnitConversions.WaitFileToOpen(analysisname & "_" & pilegroupName & ".$si", BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
             AddFile = analysisname & "_" & pilegroupName & ".$si"
-            WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+            UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
 
-            getPileStressPilegroup(pilegroupName, analysisname, bl)
+            AnalysisFileIO.getPileStressPilegroup(pilegroupName, analysisname, bl)
             updateGlobalStresses(bl)
 
             If ShowHints = False Then
@@ -262,7 +262,7 @@ Partial Module PileAnalysisModule2
             openParts(BinaryResources.GetInt(2)) = "D_"
             openParts(BinaryResources.GetInt(15)) = pilegroupName
             openParts(BinaryResources.GetInt(16)) = ".ssd"
-            WaitFileToOpen(String.Concat(openParts), BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+            UnitConversions.WaitFileToOpen(String.Concat(openParts), BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
             Dim fileParts(BinaryResources.GetInt(17) - 1) As String
             fileParts(BinaryResources.GetInt(1)) = analysisname
             fileParts(BinaryResources.GetInt(0)) = "eid_"
@@ -271,9 +271,9 @@ Partial Module PileAnalysisModule2
             fileParts(BinaryResources.GetInt(15)) = pilegroupName
             fileParts(BinaryResources.GetInt(16)) = ".ssd"
             AddFile = String.Concat(fileParts)
-            WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
+            UnitConversions.WaitIfFileExists(AddFile, BinaryResources.GetFloat(26), BinaryResources.GetFloat(30))
 
-            getDisplacementsPilegroupEigen(pilegroupName, nmode, analysisname, bl, theta, Me._rotationAngle)
+            AnalysisFileIO.getDisplacementsPilegroupEigen(pilegroupName, nmode, analysisname, bl, theta, Me._rotationAngle)
 
 
         End Sub

@@ -176,7 +176,7 @@ Partial Module PileAnalysisModule2
                     Elements(pbi - 1).recordtrapezoidalLoad3D()
                 Next
                 PrintLine(1, "# OutputCommands ")
-                recordStaticANalysis(PrimaryResults.UseCustomTolerance, PrimaryResults.CustomTolerancePercent)
+                AnalysisFileIO.recordStaticANalysis(PrimaryResults.UseCustomTolerance, PrimaryResults.CustomTolerancePercent)
 
                 PrintLine(1, "# Output")
                 PrintLine(1, "recorder Node -file " + "DispResult.out" + " -time -nodeRange 1 " + CStr(Nodes.Count + 1) + " -dof 1 2 3 disp")
@@ -221,7 +221,7 @@ Partial Module PileAnalysisModule2
                 DY_Value = SecondaryItems.Count + 1
                 DY_Deta = SecondaryItems.Count + Elements.Count + 1
 
-                recordPushoverANalysis3D(1, e + 1, DY_Value, DY_Deta, PrimaryResults.DX.GetUpperBound(0) + 1, e, PrimaryResults.UseCustomTolerance, PrimaryResults.CustomTolerancePercent)
+                AnalysisFileIO.recordPushoverANalysis3D(1, e + 1, DY_Value, DY_Deta, PrimaryResults.DX.GetUpperBound(0) + 1, e, PrimaryResults.UseCustomTolerance, PrimaryResults.CustomTolerancePercent)
                 FileClose(1)
             ElseIf PrimaryResults.AnalysisType = 2 Then
                 PrintLine(1, "# analysisStepscommand ")
@@ -233,7 +233,7 @@ Partial Module PileAnalysisModule2
                     Elements(pbi - 1).recordtrapezoidalLoad3D()
                 Next
                 PrintLine(1, "# OutputCommands ")
-                recordStaticANalysis(PrimaryResults.UseCustomTolerance, PrimaryResults.CustomTolerancePercent)
+                AnalysisFileIO.recordStaticANalysis(PrimaryResults.UseCustomTolerance, PrimaryResults.CustomTolerancePercent)
 
                 PrintLine(1, "# Output")
                 PrintLine(1, "recorder Node -file " + "DispResult.out" + " -time -nodeRange 1 " + CStr(Nodes.Count + 1) + " -dof 1 2 3 disp")
@@ -271,10 +271,10 @@ Partial Module PileAnalysisModule2
 
             End If
 
-            RunTcl(a, b, 0)
+            AnalysisFileIO.RunTcl(a, b, 0)
 
             If PrimaryResults.AnalysisType = 0 Or PrimaryResults.AnalysisType = 2 Then
-                getExitCode(a, 0)
+                AnalysisFileIO.getExitCode(a, 0)
             End If
 
         End Sub

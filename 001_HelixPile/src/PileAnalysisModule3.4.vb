@@ -10,11 +10,11 @@ Partial Module PileAnalysisModule3
 
                 rr = rr + 1
                 Dim Li As Single = Math.Round(N.Sections(Tot - 1).Li, 3), Lf As Single = Math.Round(N.Sections(Tot - 1).Lf, 3)
-                Data(0, rr) = Li & "L=" & GeneralInfo().UnitLabel & Lf & "  ~" & NonHelicalSections(N.Sections(Tot - 1).NonHelicalIndex).Name(0)
-                Data(1, rr) = NonHelicalSections(N.Sections(Tot - 1).NonHelicalIndex).BinaryImg
+                Data(0, rr) = Li & "L=" & MOD_3D_Project.GeneralInfo().UnitLabel & Lf & "  ~" & CountryLookup.NonHelicalSections(N.Sections(Tot - 1).NonHelicalIndex).Name(0)
+                Data(1, rr) = CountryLookup.NonHelicalSections(N.Sections(Tot - 1).NonHelicalIndex).BinaryImg
                 rr = rr + 1
-                Data(0, rr) = NonHelicalSections(N.Sections(Tot - 1).NonHelicalIndex).Name(3)
-                Data(1, rr) = NonHelicalSections(N.Sections(Tot - 1).NonHelicalIndex).Name(2)
+                Data(0, rr) = CountryLookup.NonHelicalSections(N.Sections(Tot - 1).NonHelicalIndex).Name(3)
+                Data(1, rr) = CountryLookup.NonHelicalSections(N.Sections(Tot - 1).NonHelicalIndex).Name(2)
 
 
             Next

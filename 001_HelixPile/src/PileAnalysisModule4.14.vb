@@ -73,7 +73,7 @@ Partial Friend Module PileAnalysisModule4
 
 
             'update design shear
-            SetStressPointDesignShearNH(profileIndex, HPILE, Verbose_output, Stage, AnalysisOptions, errString, HelicalAnchors(material.Index), results, material)
+            SetStressPointDesignShearNH(profileIndex, HPILE, Verbose_output, Stage, AnalysisOptions, errString, CountryLookup.HelicalAnchors(material.Index), results, material)
 
 
             If Stage.SPTindex >= BinaryResources.GetInt(1) Then
@@ -82,11 +82,11 @@ Partial Friend Module PileAnalysisModule4
                     If AnalysisOptions.UseTexasDOTcone AndAlso profile.SptRecords(Stage.SPTindex).IsTexasCone Then 'Texas cone and torque cone
                         Select Case AnalysisOptions.TXdotMethod
                             Case 0 'cone
-                                SetStressPointDesignShearTexasCone(profileIndex, HPILE, Stage, AnalysisOptions, errString, HelicalAnchors(material.Index), results, material, profile.SptRecords(Stage.SPTindex))
+                                SetStressPointDesignShearTexasCone(profileIndex, HPILE, Stage, AnalysisOptions, errString, CountryLookup.HelicalAnchors(material.Index), results, material, profile.SptRecords(Stage.SPTindex))
                             Case 1
-                                SetStressPointDesignShearTexasConeSalman(profileIndex, HPILE, Stage, AnalysisOptions, errString, HelicalAnchors(material.Index), results, material, profile.SptRecords(Stage.SPTindex))
+                                SetStressPointDesignShearTexasConeSalman(profileIndex, HPILE, Stage, AnalysisOptions, errString, CountryLookup.HelicalAnchors(material.Index), results, material, profile.SptRecords(Stage.SPTindex))
                             Case 2
-                                SetStressPointDesignShearTexasConeSalman2024(profileIndex, HPILE, Stage, AnalysisOptions, errString, HelicalAnchors(material.Index), results, material, profile.SptRecords(Stage.SPTindex))
+                                SetStressPointDesignShearTexasConeSalman2024(profileIndex, HPILE, Stage, AnalysisOptions, errString, CountryLookup.HelicalAnchors(material.Index), results, material, profile.SptRecords(Stage.SPTindex))
                         End Select
                     End If
                 Catch ex As Exception
@@ -104,7 +104,7 @@ Partial Friend Module PileAnalysisModule4
                             Case BinaryResources.GetInt(0)
 
                                 'update design shear 
-                                SetStressPointDesignShearTRM_DIP(profileIndex, HPILE, Stage, AnalysisOptions, errString, HelicalAnchors(material.Index), results, material, profile.DCP_Records(Stage.DCP_Index))
+                                SetStressPointDesignShearTRM_DIP(profileIndex, HPILE, Stage, AnalysisOptions, errString, CountryLookup.HelicalAnchors(material.Index), results, material, profile.DCP_Records(Stage.DCP_Index))
 
                         End Select
                     End If

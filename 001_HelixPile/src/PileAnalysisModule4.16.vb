@@ -77,7 +77,7 @@ Partial Friend Module PileAnalysisModule4
             SetStressPointMesh(z, zo, projInfo, legacyDrag, ps_)
 
 
-            Dim PileQwaterBelowGWT As Double = Y_SurfaceGeneral(nodeStep, projInfo.CoordX, soilLayering)
+            Dim PileQwaterBelowGWT As Double = SurfaceCalculations.Y_SurfaceGeneral(nodeStep, projInfo.CoordX, soilLayering)
             Dim i As Integer, j As Integer
             Dim waterElevation As Double
             Dim DistAboveGround As Integer
@@ -87,9 +87,9 @@ Partial Friend Module PileAnalysisModule4
 
             If TrueDistributionSetMode Then
                 i = GetInt(1)
-                waterElevation = Water_EL(nodeStep, z.XCoord(i), soilLayering, DistAboveGround)
-                Water_u = Water_UatXYZ(nodeStep, soilLayering, z.XCoord(i), z.ZCoord(i), GetDouble(8), soilLayering.ProjectInfo)
-                SV_E_zero = SVE(nodeStep, z.XCoord(i), z.ZCoord(i), waterElevation, Water_u, InputSoilData,
+                waterElevation = FlowBoundaryHelpers.Water_EL(nodeStep, z.XCoord(i), soilLayering, DistAboveGround)
+                Water_u = FlowBoundaryHelpers.Water_UatXYZ(nodeStep, soilLayering, z.XCoord(i), z.ZCoord(i), GetDouble(8), soilLayering.ProjectInfo)
+                SV_E_zero = SurfaceCalculations.SVE(nodeStep, z.XCoord(i), z.ZCoord(i), waterElevation, Water_u, InputSoilData,
                                 CBool(GetInt(1)), layerHint, layers, soilLayering,
                                 CBool(GetInt(0)),
                                 CBool(GetInt(1)),
@@ -103,20 +103,20 @@ Partial Friend Module PileAnalysisModule4
                     z.w(i) = GetDouble(3)
                     z.MyXML(i) = New FormulaFormatting.FractionBuilder
                     Dim water_EL_i As Double = z.ZCoord(i)
-                    waterElevation = Water_EL(nodeStep, z.XCoord(i), soilLayering, DistAboveGround)
-                    Water_u = Water_UatXYZ(nodeStep, soilLayering, z.XCoord(i), z.ZCoord(i), GetDouble(8), soilLayering.ProjectInfo)
+                    waterElevation = FlowBoundaryHelpers.Water_EL(nodeStep, z.XCoord(i), soilLayering, DistAboveGround)
+                    Water_u = FlowBoundaryHelpers.Water_UatXYZ(nodeStep, soilLayering, z.XCoord(i), z.ZCoord(i), GetDouble(8), soilLayering.ProjectInfo)
                     z.PorePressure(i) = Water_u
 
                     If ShaftitoIsAcrossInterface Then
                         soilLayering.SurfaceLines(GetInt(1)).GenerateEquivalentBoringAtX(nodeStep, z.XCoord(i), soilLayering, InputSoilData, layers, CempStruct)
                     End If
 
-                    z.SVeff(i) = SVE(nodeStep, z.XCoord(i), z.ZCoord(i), waterElevation, Water_u, InputSoilData, CBool(GetInt(0)), layerHint, layers, soilLayering, CBool(GetInt(0)), CBool(GetInt(1)), SoilCodeDefaults.Columns(GetInt(1)), CBool(GetInt(1)), CempStruct) - SV_E_zero
+                    z.SVeff(i) = SurfaceCalculations.SVE(nodeStep, z.XCoord(i), z.ZCoord(i), waterElevation, Water_u, InputSoilData, CBool(GetInt(0)), layerHint, layers, soilLayering, CBool(GetInt(0)), CBool(GetInt(1)), SoilCodeDefaults.Columns(GetInt(1)), CBool(GetInt(1)), CempStruct) - SV_E_zero
                     z.SVtot(i) = z.SVeff(i) + Water_u
 
 
-                    z.SoilLayers(i) = SoilAt_XYZ(nodeStep, z.XCoord(i), z.ZCoord(i), soilLayering, InputSoilData, layers, NoGWlayer_selected_as_candidate, CBool(GetInt(1)), CBool(GetInt(1)), ShaftinoIsAcrossInterface, CBool(GetInt(1)), CempStruct)
-                    layerIndex = LayerAt_XYZ(nodeStep, z.XCoord(i), z.ZCoord(i), soilLayering.Stages(nodeStep), InputSoilData, soilLayering, CBool(GetInt(1)))
+                    z.SoilLayers(i) = UnitConversions.SoilAt_XYZ(nodeStep, z.XCoord(i), z.ZCoord(i), soilLayering, InputSoilData, layers, NoGWlayer_selected_as_candidate, CBool(GetInt(1)), CBool(GetInt(1)), ShaftinoIsAcrossInterface, CBool(GetInt(1)), CempStruct)
+                    layerIndex = UnitConversions.LayerAt_XYZ(nodeStep, z.XCoord(i), z.ZCoord(i), soilLayering.Stages(nodeStep), InputSoilData, soilLayering, CBool(GetInt(1)))
 
                     If layerIndex >= GetInt(1) Then
                         z.OverConsolidationRatio(i) = InputSoilData.OCR(layerIndex)
@@ -139,9 +139,9 @@ Partial Friend Module PileAnalysisModule4
             If formPile.IsHelical Then
                 Return GetInt(1)
             Else
-                Dim sectionType As Object = CallByName(NonHelicalSections(i), TextDecoder.Decode("", 63694), CallType.Get)
+                Dim sectionType As Object = CallByName(CountryLookup.NonHelicalSections(i), TextDecoder.Decode("", 63694), CallType.Get)
                 If sectionType = GetInt(2) Then
-                    If CallByName(NonHelicalSections(i), TextDecoder.Decode("", 58015), CallType.Get) = GetInt(1) Then
+                    If CallByName(CountryLookup.NonHelicalSections(i), TextDecoder.Decode("", 58015), CallType.Get) = GetInt(1) Then
                         Return GetInt(16)
                     Else
                         ReturnNorlundPileType = GetInt(1)
@@ -150,7 +150,7 @@ Partial Friend Module PileAnalysisModule4
                     End If
                 ElseIf sectionType = GetInt(15) Then
                     Return GetInt(0)
-                ElseIf CallByName(NonHelicalSections(i), TextDecoder.Decode("", 57790), CallType.Get) = GetInt(0) Then
+                ElseIf CallByName(CountryLookup.NonHelicalSections(i), TextDecoder.Decode("", 57790), CallType.Get) = GetInt(0) Then
                     Return GetInt(3)
                 Else
                     Return GetInt(1)
@@ -180,11 +180,11 @@ Partial Friend Module PileAnalysisModule4
                     Next
                     If z.SoilLayers(i).SoilType = GetInt(16) Then
                         Dim IsRockBond As Boolean
-                        If CallByName(NonHelicalSections(projInfo.Sections(lpi).NonHelicalIndex), TextDecoder.Decode("", 59124), CallType.Get) = GetInt(1) Then
+                        If CallByName(CountryLookup.NonHelicalSections(projInfo.Sections(lpi).NonHelicalIndex), TextDecoder.Decode("", 59124), CallType.Get) = GetInt(1) Then
                             IsRockBond = CBool(GetInt(1))
-                        ElseIf CallByName(NonHelicalSections(projInfo.Sections(lpi).NonHelicalIndex), TextDecoder.Decode("", 59124), CallType.Get) = GetInt(3) Then
+                        ElseIf CallByName(CountryLookup.NonHelicalSections(projInfo.Sections(lpi).NonHelicalIndex), TextDecoder.Decode("", 59124), CallType.Get) = GetInt(3) Then
                             IsRockBond = CBool(GetInt(1))
-                        ElseIf CallByName(NonHelicalSections(projInfo.Sections(lpi).NonHelicalIndex), TextDecoder.Decode("", 59124), CallType.Get) = GetInt(0) Then
+                        ElseIf CallByName(CountryLookup.NonHelicalSections(projInfo.Sections(lpi).NonHelicalIndex), TextDecoder.Decode("", 59124), CallType.Get) = GetInt(0) Then
                             IsRockBond = CBool(GetInt(0))
                         End If
 
@@ -200,7 +200,7 @@ Partial Friend Module PileAnalysisModule4
                                     IsRockBond = CBool(GetInt(0))
                                     Dim rok As New PileCapacityMethods.PileCapacity
                                     Dim Qu As Double = z.SoilLayers(i).RockQu
-                                    Dim QSIDEfactor As Double = rok.FHWA_Rock_Fsn(Qu, pyci_.DrilledPile_Cfactor_Rock, Project3D.GeneralInfo, z.SoilLayers(i).RQD, z.SoilLayers(i).Rock_JointsOpen)
+                                    Dim QSIDEfactor As Double = rok.FHWA_Rock_Fsn(Qu, pyci_.DrilledPile_Cfactor_Rock, CountryLookup.Project3D.GeneralInfo, z.SoilLayers(i).RQD, z.SoilLayers(i).Rock_JointsOpen)
                                     z.c(i) = QSIDEfactor
                                     z.FrictionResistance(i) = GetDouble(8)
                                 Case 3 ' RECO tool
@@ -208,20 +208,20 @@ Partial Friend Module PileAnalysisModule4
                                     Dim rok As New PileCapacityMethods.PileCapacity
                                     Dim Qu As Double = z.SoilLayers(i).RockQu
                                     Dim fRecon As Double
-                                    Dim Kfc As Double = Concrete(GetInt(1)).Fc
+                                    Dim Kfc As Double = CountryLookup.Concrete(GetInt(1)).Fc
                                     Try
-                                        Dim tempNH As SectionModule.ConcreteSection = CallByName(NonHelicalSections(z.ab(i)), TextDecoder.Decode("", 58374), CallType.Get)
-                                        If tempNH IsNot Nothing Then Kfc = Concrete(tempNH.ConcMatIndex).Fc
+                                        Dim tempNH As SectionModule.ConcreteSection = CallByName(CountryLookup.NonHelicalSections(z.ab(i)), TextDecoder.Decode("", 58374), CallType.Get)
+                                        If tempNH IsNot Nothing Then Kfc = CountryLookup.Concrete(tempNH.ConcMatIndex).Fc
                                     Catch ex As Exception
                                     End Try
-                                    fRecon = rok.FHWA_1999_RockQside(z.SoilLayers(i).RQD, Qu, Kfc, z.SoilLayers(i).Rock_JointsOpen, Project3D.GeneralInfo)
+                                    fRecon = rok.FHWA_1999_RockQside(z.SoilLayers(i).RQD, Qu, Kfc, z.SoilLayers(i).Rock_JointsOpen, CountryLookup.Project3D.GeneralInfo)
                                     z.c(i) = fRecon
                                     z.FrictionResistance(i) = GetDouble(8)
                                 Case 4 ' SALMAN 2024
                                     z.c(i) = z.SoilLayers(i).Bond * Diameter
                                     z.FrictionResistance(i) = GetDouble(8)
 
-                                    Dim DrillingRateExchange As Double = SoilFormulas.BearingFormulas.Fs_RockSalman2024FromQu(z.SoilLayers(i), z.SoilLayers(i).RQD, z.SoilLayers(i).REC, Project3D.GeneralInfo, z.MyXML(i), pyci_.SalmanDontLimitTCPto2INCH)
+                                    Dim DrillingRateExchange As Double = SoilFormulas.BearingFormulas.Fs_RockSalman2024FromQu(z.SoilLayers(i), z.SoilLayers(i).RQD, z.SoilLayers(i).REC, CountryLookup.Project3D.GeneralInfo, z.MyXML(i), pyci_.SalmanDontLimitTCPto2INCH)
                                     If DrillingRateExchange >= GetDouble(8) Then
                                         z.c(i) = DrillingRateExchange
                                     End If
@@ -231,13 +231,13 @@ Partial Friend Module PileAnalysisModule4
                                     z.c(i) = z.SoilLayers(i).Bond * Diameter
                                     z.FrictionResistance(i) = GetDouble(8)
                                     If z.SoilLayers(i).RockExactType = GetInt(0) Then ' LIME STONE OPTION USED
-                                        If soilLayering.SPTindex >= GetInt(1) AndAlso soilLayering.SPTindex <= Project3D.SptRecords.Count - GetInt(0) Then
+                                        If soilLayering.SPTindex >= GetInt(1) AndAlso soilLayering.SPTindex <= CountryLookup.Project3D.SptRecords.Count - GetInt(0) Then
                                             Dim relElev_sp As Double = InputSoilData.Layers(GetInt(0)).EL - z.ZCoord(i)
 
                                             If relElev_sp > GetDouble(8) Then
-                                                Project3D.SptRecords(soilLayering.SPTindex).GetRQDatDepth(relElev_sp)
+                                                CountryLookup.Project3D.SptRecords(soilLayering.SPTindex).GetRQDatDepth(relElev_sp)
 
-                                                Dim InitialRECfromBH As Double = Project3D.SptRecords(soilLayering.SPTindex).GetRECatDepth(relElev_sp)
+                                                Dim InitialRECfromBH As Double = CountryLookup.Project3D.SptRecords(soilLayering.SPTindex).GetRECatDepth(relElev_sp)
                                                 If InitialRECfromBH > GetDouble(8) Then z.SoilLayers(i).REC = InitialRECfromBH
                                             End If
                                         End If
@@ -338,14 +338,14 @@ Partial Friend Module PileAnalysisModule4
 
             Dim pileKey As Integer
             Dim layerHint As Integer
-            Dim PileQwaterBelowGWT As Double = Y_SurfaceGeneral(nodeStep, projInfo.CoordX, soilLayering)
+            Dim PileQwaterBelowGWT As Double = SurfaceCalculations.Y_SurfaceGeneral(nodeStep, projInfo.CoordX, soilLayering)
             Dim dispValue As Double
             Dim prevailCalcType As Boolean = CBool(GetInt(1))
             Dim NHpileLayerArray As New List(Of Boolean)
             Dim PileTipRL, lastRlincrement As Double
             If Not forNegativeResistance Then
-                For k As Integer = GetInt(1) To NonHelicalSections().Count - GetInt(0) Step GetInt(0)
-                    Dim gmbMat As SectionModule.ConcreteSection = CallByName(NonHelicalSections(k), TextDecoder.Decode("", 60555), CallType.Get)
+                For k As Integer = GetInt(1) To CountryLookup.NonHelicalSections().Count - GetInt(0) Step GetInt(0)
+                    Dim gmbMat As SectionModule.ConcreteSection = CallByName(CountryLookup.NonHelicalSections(k), TextDecoder.Decode("", 60555), CallType.Get)
                     If gmbMat IsNot Nothing Then
                         NHpileLayerArray.Add(gmbMat.HasExternalCasing)
                     Else
@@ -358,7 +358,7 @@ Partial Friend Module PileAnalysisModule4
             lastRlincrement = z.ZCoord(PileTipRL)
             For j As Integer = GetInt(1) To PileTipRL Step GetInt(0) ' stressDeformationIncrements
                 dispValue = PileQwaterBelowGWT - z.ZCoord(j)
-                layerHint = LayerAt_XYZ(nodeStep, z.XCoord(j), z.ZCoord(j), soilLayering.Stages(nodeStep), InputSoilData, soilLayering, CBool(GetInt(1)))
+                layerHint = UnitConversions.LayerAt_XYZ(nodeStep, z.XCoord(j), z.ZCoord(j), soilLayering.Stages(nodeStep), InputSoilData, soilLayering, CBool(GetInt(1)))
                 If forNegativeResistance Then
                     z.z(j) = setSoilDisplacedVolumeV(z, j, prevailCalcType, soilLayering.ProjectInfo)
                     z.IsPinned(j) = CBool(GetInt(0))
@@ -378,7 +378,7 @@ Partial Friend Module PileAnalysisModule4
                         If pileKey = GetInt(16) Then
                             If z.ZCoord(j) < GetDouble(2737) Then j = j
                             If probetip_isplugged Then
-                                Dim OutOfTheGround As Double = (CType(NonHelicalSections(z.ab(j)), BeamElement).Beam.D * soilLayering.ProjectInfo.Span)
+                                Dim OutOfTheGround As Double = (CType(CountryLookup.NonHelicalSections(z.ab(j)), BeamElement).Beam.D * soilLayering.ProjectInfo.Span)
                                 If z.ZCoord(j) - lastRlincrement > OutOfTheGround * GetDouble(60) Then
                                     probetip_isplugged = CBool(GetInt(1))
                                 End If

@@ -273,11 +273,11 @@ Partial Module PileAnalysisModule4
             ratio = (distance - ThisPile.Sections(sectionID).Li) / ThisPile.Sections(sectionID).dL
 
             If ThisPile.Sections(sectionID).IsTampered Then
-                Dim nhSection As Object = NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex))
+                Dim nhSection As Object = CountryLookup.NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex))
                 Return nhSection.PerimeterAt(ratio, ThisPile.Sections(sectionID).PreviousSection, True) * nhSectionIDS.Span
             Else
 
-                Return NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex)).PerimeterAt() * nhSectionIDS.Span
+                Return CountryLookup.NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex)).PerimeterAt() * nhSectionIDS.Span
             End If
 
 
@@ -304,10 +304,10 @@ Partial Module PileAnalysisModule4
             Dim ratio As Single
             ratio = (distance - ThisPile.Sections(sectionID).Li) / ThisPile.Sections(sectionID).dL
             If ThisPile.Sections(sectionID).IsTampered Then
-                Return NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex)).PerimeterAt(True, ThisPile.Sections(sectionID).PreviousSection, ThisPile.Sections(sectionID).dL)
+                Return CountryLookup.NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex)).PerimeterAt(True, ThisPile.Sections(sectionID).PreviousSection, ThisPile.Sections(sectionID).dL)
             Else
 
-                Return NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex)).PerimeterAt()
+                Return CountryLookup.NonHelicalSections((ThisPile.Sections(sectionID).NonHelicalIndex)).PerimeterAt()
             End If
 
         End Function

@@ -52,7 +52,7 @@ Partial Module PileAnalysisModule4
             'CHECK FOR FINS AT TOP OF PILE
             Dim CheckPfin As Integer = -1
             If lunit.HasFins Then
-                CheckPfin = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, lunit.CoatingModel.ConfigTag)
+                CheckPfin = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, lunit.CoatingModel.ConfigTag)
                 If CheckPfin >= BinaryResources.GetInt(1) Then
                     IGNORE_LENGTH = False
                 End If
@@ -83,7 +83,7 @@ Partial Module PileAnalysisModule4
             Else
                 'CALCULATE SURFACE AREAS 
                 Dim PtopCurrent As Double = 0.0, finconfig As PileFinModule.PileFinConfiguration = Nothing
-                If CheckPfin >= BinaryResources.GetInt(1) Then finconfig = Project3D.PileFinConfigs(CheckPfin)
+                If CheckPfin >= BinaryResources.GetInt(1) Then finconfig = CountryLookup.Project3D.PileFinConfigs(CheckPfin)
                 Dim Qbot As Double = Return_ShaftGroutPerimeterAtPoint(Pz, BinaryResources.GetInt(1), lunit, uPROJECT, uSHAFT, finconfig)
                 'do for stress points after fix length
                 For i = i0 + BinaryResources.GetInt(0) To Pz.XCoord.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
@@ -136,10 +136,10 @@ Partial Module PileAnalysisModule4
             'CHECK FOR FINS AT TOP OF PILE
             Dim finconfig As PileFinModule.PileFinConfiguration = Nothing
             If FinningCalculationsOn AndAlso lunit.HasFins Then
-                Dim CheckPfin As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, lunit.CoatingModel.ConfigTag)
+                Dim CheckPfin As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, lunit.CoatingModel.ConfigTag)
                 If CheckPfin >= BinaryResources.GetInt(1) Then
                     IGNORE_LENGTH = False
-                    finconfig = Project3D.PileFinConfigs(CheckPfin)
+                    finconfig = CountryLookup.Project3D.PileFinConfigs(CheckPfin)
                 End If
             End If
 
@@ -402,11 +402,11 @@ Partial Module PileAnalysisModule4
                         Exit For
                     End If
                 Next
-                Pz.i(i) = NonHelicalSections(uSHAFT.Sections(k).NonHelicalIndex).Dp
+                Pz.i(i) = CountryLookup.NonHelicalSections(uSHAFT.Sections(k).NonHelicalIndex).Dp
                 sozi = CType((soz - uSHAFT.Sections(k).Li) / uSHAFT.Sections(k).dL, Single)
 
                 If uSHAFT.Sections(k).IsTampered Then
-                    Pz.i(i) = NonHelicalSections(uSHAFT.Sections(k).NonHelicalIndex).getDside(sozi, uSHAFT.Sections(k).PreviousSection, True)
+                    Pz.i(i) = CountryLookup.NonHelicalSections(uSHAFT.Sections(k).NonHelicalIndex).getDside(sozi, uSHAFT.Sections(k).PreviousSection, True)
                 End If
 
 
@@ -423,8 +423,8 @@ Partial Module PileAnalysisModule4
 
             Dim DopennCalc As New List(Of Double)
             Dim HopenCalc As New List(Of Double)
-            For s = 0 To NonHelicalSections.Count - 1
-                Dim sread As SectionModule.ConcreteSection = NonHelicalSections(s)
+            For s = 0 To CountryLookup.NonHelicalSections.Count - 1
+                Dim sread As SectionModule.ConcreteSection = CountryLookup.NonHelicalSections(s)
                 If sread IsNot Nothing Then
 
 
@@ -500,11 +500,11 @@ Partial Module PileAnalysisModule4
                 Dim ShaftLength = uSHAFT.GetLength
 
                 For Each fin In uSHAFT.MyFins
-                    Dim iFinConfig = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, fin.ConfigTag)
+                    Dim iFinConfig = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, fin.ConfigTag)
                     If iFinConfig >= BinaryResources.GetInt(1) Then
-                        Dim FinConfig As PileFinModule.PileFinConfiguration = Project3D.PileFinConfigs(iFinConfig).Clone(True)
+                        Dim FinConfig As PileFinModule.PileFinConfiguration = CountryLookup.Project3D.PileFinConfigs(iFinConfig).Clone(True)
                         Dim pinStart As Double = fin.GetLstart(ShaftLength, BinaryResources.GetInt(8))
-                        Dim pinEN As Double = pinStart + FinConfig.GetLength(Project3D.GeneralInfo.Span)
+                        Dim pinEN As Double = pinStart + FinConfig.GetLength(CountryLookup.Project3D.GeneralInfo.Span)
                         If pinStart >= BinaryResources.GetInt(8) Then
 
 
@@ -512,8 +512,8 @@ Partial Module PileAnalysisModule4
                                 Dim soz As Double = PileAnalysisModule4.StressPointDistanceFromStart(i, Pz)
                                 Pz.j(i) = BinaryResources.GetInt(8)
                                 If soz >= pinStart And Not soz >= pinEN Then
-                                    Dim Deffinitner As Double = GetFinEffectiveDepthAtPosition(FinConfig, soz, fin, Project3D.GeneralInfo, BinaryResources.GetInt(8), ShaftLength)
-                                    Deffinitner *= Project3D.GeneralInfo.Span
+                                    Dim Deffinitner As Double = GetFinEffectiveDepthAtPosition(FinConfig, soz, fin, CountryLookup.Project3D.GeneralInfo, BinaryResources.GetInt(8), ShaftLength)
+                                    Deffinitner *= CountryLookup.Project3D.GeneralInfo.Span
                                     Dim MX_y = Pz.n(i)
                                     Dim MY_W = Pz.m(i)
                                     Dim Feffective As Double = (BinaryResources.GetDouble(11)) * Deffinitner + MX_y
@@ -590,11 +590,11 @@ Partial Module PileAnalysisModule4
                         Exit For
                     End If
                 Next
-                Pz.i(i) = Project3D.StoneColumnSections(uSHAFT.Sections(k).NonHelicalIndex).Diameter
+                Pz.i(i) = CountryLookup.Project3D.StoneColumnSections(uSHAFT.Sections(k).NonHelicalIndex).Diameter
                 sozi = CType((soz - uSHAFT.Sections(k).Li) / uSHAFT.Sections(k).dL, Single)
 
                 If uSHAFT.Sections(k).IsTampered Then
-                    Pz.i(i) = Project3D.StoneColumnSections(uSHAFT.Sections(k).NonHelicalIndex).getDside(sozi, uSHAFT.Sections(k).PreviousSection, True)
+                    Pz.i(i) = CountryLookup.Project3D.StoneColumnSections(uSHAFT.Sections(k).NonHelicalIndex).getDside(sozi, uSHAFT.Sections(k).PreviousSection, True)
                 End If
 
 
@@ -613,7 +613,7 @@ Partial Module PileAnalysisModule4
             Dim DopennCalc As New List(Of Double)
             Dim HopenCalc As New List(Of Double)
 
-            For Each sColumn In Project3D.StoneColumnSections
+            For Each sColumn In CountryLookup.Project3D.StoneColumnSections
 
                 DopennCalc.Add(sColumn.Diameter)
                 HopenCalc.Add(sColumn.Diameter)
@@ -669,8 +669,8 @@ Partial Module PileAnalysisModule4
 
             Dim Finconfig As PileFinModule.PileFinConfiguration = Nothing
             If lunit.HasFins And FinningCalculationsOn Then
-                Dim iFinConfig = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, lunit.CoatingModel.ConfigTag)
-                Finconfig = Project3D.PileFinConfigs(iFinConfig)
+                Dim iFinConfig = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, lunit.CoatingModel.ConfigTag)
+                Finconfig = CountryLookup.Project3D.PileFinConfigs(iFinConfig)
             End If
 
             If Finconfig Is Nothing Then

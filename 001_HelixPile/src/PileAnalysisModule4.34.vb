@@ -23,9 +23,9 @@ Partial Module PileAnalysisModule4
             Dim FinSeti As PileFinModule.PileFinConfiguration = Nothing
             If addFins Then
                 If structureID.HasFins Then
-                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, structureID.CoatingModel.FinTag)
+                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, structureID.CoatingModel.FinTag)
                     If findex >= 0 Then
-                        FinSeti = Project3D.PileFinConfigs(findex)
+                        FinSeti = CountryLookup.Project3D.PileFinConfigs(findex)
                     End If
 
                 End If
@@ -82,9 +82,9 @@ Partial Module PileAnalysisModule4
             Dim FinSeti As PileFinModule.PileFinConfiguration = Nothing
             If addFins Then
                 If structureID.HasFins Then
-                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, structureID.CoatingModel.FinTag)
+                    Dim findex As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, structureID.CoatingModel.FinTag)
                     If findex >= 0 Then
-                        FinSeti = Project3D.PileFinConfigs(findex)
+                        FinSeti = CountryLookup.Project3D.PileFinConfigs(findex)
                     End If
 
                 End If
@@ -184,7 +184,7 @@ Partial Module PileAnalysisModule4
                 End If
 
             ElseIf NST = 1 Then
-                PileCapacityMethods.PileCapacity.OneilReeseSetPYsideCurve(StressPoint, dSum, pResidual, SoilSoft, Project3D.GeneralInfo)
+                PileCapacityMethods.PileCapacity.OneilReeseSetPYsideCurve(StressPoint, dSum, pResidual, SoilSoft, CountryLookup.Project3D.GeneralInfo)
             End If
         End Sub
         ''' <summary>
@@ -214,7 +214,7 @@ Partial Module PileAnalysisModule4
             ' negative primary horizontal value.
             Dim isCompressionZone As Boolean = 1
 
-            PassSectionTypeToStressPoints(rebarMeshes.BarMesh(i), i, HelicalAnchors(ActivePile.Index), ActivePile)
+            PassSectionTypeToStressPoints(rebarMeshes.BarMesh(i), i, CountryLookup.HelicalAnchors(ActivePile.Index), ActivePile)
             Dim isTension As Boolean = 0
             If LG.HorizontalXPrimary(i) < 0 Then
                 isTension = 1
@@ -227,15 +227,15 @@ Partial Module PileAnalysisModule4
             Dim isFirstZone As Boolean = False
             If ActivePile.IsHelical Then
                 is1stSlice = 1
-                SetPYshaftSprings(i, HelicalAnchors(ActivePile.Index), supportFemInfo, CountSectionAxial, isFirstZone, isAutomate, is1stSlice, ActivePile, SpringSets, rebarMeshes, addFins)
-                SetPYshaftSpringsTension(i, HelicalAnchors(ActivePile.Index), supportFemInfo, CountSectionAxial, isFirstZone, ActivePile, SpringSets, rebarMeshes, addFins)
+                SetPYshaftSprings(i, CountryLookup.HelicalAnchors(ActivePile.Index), supportFemInfo, CountSectionAxial, isFirstZone, isAutomate, is1stSlice, ActivePile, SpringSets, rebarMeshes, addFins)
+                SetPYshaftSpringsTension(i, CountryLookup.HelicalAnchors(ActivePile.Index), supportFemInfo, CountSectionAxial, isFirstZone, ActivePile, SpringSets, rebarMeshes, addFins)
                 is1stSpringInPairs = 1
                 SetPlatePYresponses(i, SpringSets, isFirstZone, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile, rebarMeshes)
                 SetPlatePYresponsesTension(i, SpringSets, isFirstZone, MaxRmva, Iuplift, isFirstZone, 0, ActivePile, rebarMeshes)
             Else
                 is1stSlice = 1
-                SetPYshaftSpringsNH(i, HelicalAnchors(ActivePile.Index), supportFemInfo, CountSectionAxial, isFirstZone, isAutomate, is1stSlice, ActivePile, SpringSets, rebarMeshes)
-                SetPYshaftSpringsTensionNH(i, HelicalAnchors(ActivePile.Index), supportFemInfo, CountSectionAxial, isFirstZone, ActivePile, SpringSets, rebarMeshes)
+                SetPYshaftSpringsNH(i, CountryLookup.HelicalAnchors(ActivePile.Index), supportFemInfo, CountSectionAxial, isFirstZone, isAutomate, is1stSlice, ActivePile, SpringSets, rebarMeshes)
+                SetPYshaftSpringsTensionNH(i, CountryLookup.HelicalAnchors(ActivePile.Index), supportFemInfo, CountSectionAxial, isFirstZone, ActivePile, SpringSets, rebarMeshes)
                 is1stSpringInPairs = 1
                 SetPlatePYresponsesNH(i, SpringSets, isFirstZone, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, rebarMeshes, ActivePile)
                 SetPlatePYresponsesTensionNH(i, SpringSets, isFirstZone, MaxRmva, Iuplift, rebarMeshes, ActivePile)
@@ -246,7 +246,7 @@ Partial Module PileAnalysisModule4
         Public Sub SetPlatePYresponsesNH(ByRef i As Integer, ByRef SpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef is1stSpringInPairs As Integer, ByRef isCompressionZone As Boolean, ByRef rebarMeshes As PileResultCopier.PileAnalysis, ByRef ActivePile As CodeTables.PileModel)
             SetPlatePYresponse(i, rebarMeshes.TipStage.PyResponsesTop(i), rebarMeshes.TipStage, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, is1stSpringInPairs, isCompressionZone, ActivePile)
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.TipStage.PyResponsesTop(i), Project3D.GeneralInfo)
+                PYresponseModifyYunit(rebarMeshes.TipStage.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
             End If
         End Sub
         Public Sub SetPlatePYresponses(ByRef i As Integer, ByRef SpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef is1stSpringInPairs As Integer, ByRef isCompressionZone As Boolean, ByRef ActivePile As CodeTables.PileModel, ByRef rebarMeshes As PileResultCopier.PileAnalysis)
@@ -280,9 +280,9 @@ Partial Module PileAnalysisModule4
                 SetPlatePYresponse(i, rebarMeshes.HelixStages(j).PyResponsesTop(i), rebarMeshes.HelixStages(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, is1stSpringInPairs, Iuplift2, ActivePile)
             Next
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.TipStage.PyResponsesTop(i), Project3D.GeneralInfo)
+                PYresponseModifyYunit(rebarMeshes.TipStage.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
                 For j As Integer = 0 To ActivePile.HelixPlates.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.HelixStages(j).PyResponsesTop(i), Project3D.GeneralInfo)
+                    PYresponseModifyYunit(rebarMeshes.HelixStages(j).PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
                 Next
             End If
         End Sub
@@ -290,7 +290,7 @@ Partial Module PileAnalysisModule4
             Dim ColumnIndex As Integer = -1
             SetPlatePYresponse(i, rebarMeshes.TipStage.PyResponsesBottom(i), rebarMeshes.TipStage, SpringSets, 1, 1, 1, 0, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.TipStage.PyResponsesTop(i), Project3D.GeneralInfo)
+                PYresponseModifyYunit(rebarMeshes.TipStage.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
             End If
         End Sub
         Public Sub SetPlatePYresponsesTension(ByRef i As Integer, ByRef SpringSets As PileAnalysisModule3.PileAnalysisSettings, ByRef isFirstZone As Boolean, ByRef MaxRmva As Double, ByRef Iuplift As Boolean, ByRef Iuplift2 As Boolean, ByRef Unload As Double, ByRef ActivePile As CodeTables.PileModel, ByRef rebarMeshes As PileResultCopier.PileAnalysis)
@@ -311,9 +311,9 @@ Partial Module PileAnalysisModule4
                 SetPlatePYresponse(i, rebarMeshes.HelixStages(j).PyResponsesBottom(i), rebarMeshes.HelixStages(j), SpringSets, TensileFactor, PlasticFactor, Dempfactor, Temp2factor, MaxRmva, Iuplift, ColumnIndex, False, ActivePile)
             Next
             If isFirstZone Then
-                PYresponseModifyYunit(rebarMeshes.TipStage.PyResponsesTop(i), Project3D.GeneralInfo)
+                PYresponseModifyYunit(rebarMeshes.TipStage.PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
                 For j As Integer = 0 To ActivePile.HelixPlates.GetUpperBound(0)
-                    PYresponseModifyYunit(rebarMeshes.HelixStages(j).PyResponsesTop(i), Project3D.GeneralInfo)
+                    PYresponseModifyYunit(rebarMeshes.HelixStages(j).PyResponsesTop(i), CountryLookup.Project3D.GeneralInfo)
                 Next
             End If
         End Sub
@@ -476,7 +476,7 @@ Partial Module PileAnalysisModule4
             If TransferProfile = 0 Then
                 SetPYresponse_PlateBase(i, P, SofteningModel, sigmaStress, Kr, MaxRmva, fmax, Pref, sigmav, Depth, v, Exponent, eRF, rF, isCompressionZone, Iuplift, Ocr, rEur)
             ElseIf TransferProfile = 1 Then
-                PileCapacityMethods.PileCapacity.Oneil_Reese_SetTipCurve(P, sigmaStress, Depth, rebarMesh.StageSoilLayers(i), Project3D.GeneralInfo)
+                PileCapacityMethods.PileCapacity.Oneil_Reese_SetTipCurve(P, sigmaStress, Depth, rebarMesh.StageSoilLayers(i), CountryLookup.Project3D.GeneralInfo)
             End If
         End Sub
         Private Sub SetPYresponse_PlateBase(ByRef i As Integer, ByRef P As PileResultCopier.PYCurve, ByRef SofteningModel As Integer, ByRef sigmaStress As Double, ByRef Kr As Double, ByRef fmax As Double, ByRef dsum As Double, ByRef Pref As Double, ByRef sigmav As Double, ByRef Depth As Double, ByRef v As Double, ByRef Exponent As Double, ByRef eRF As Double, ByRef rF As Double, ByRef IsCompressed As Boolean, ByRef ISpast As Boolean, ByRef Ocr As Double, ByVal Seta As Double)
@@ -486,7 +486,7 @@ Partial Module PileAnalysisModule4
                 ' displacement grows as (j/N)^1.5 up to Depth. Example: Depth 10 and Rebars(0).D 2
                 ' give N = 5 and displacements 0, 0.894, 2.53, 4.65, 7.16, 10. N is never below 3,
                 ' and a fractional ratio is rounded when it is stored in the Integer.
-                Dim Npoints As Integer = Max(Depth / Rebars(0).D, 3)
+                Dim Npoints As Integer = Max(Depth / MOD_Concrete.Rebars(0).D, 3)
                 ReDim P.Pressure(Npoints + 0)
                 ReDim P.Displacement(Npoints + 0)
                 P.Displacement(Npoints) = Depth

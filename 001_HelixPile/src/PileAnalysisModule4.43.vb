@@ -104,7 +104,7 @@ Partial Module PileAnalysisModule4
                     Pile.FrictionResistance(i) = Friction_Resistance(i)
                     Pile.SoilLayers(i).FrictionAngle = Friction_Resistance(i)
 
-                    BoringRecord.SetEffectiveCohesionMudstonesEtc(Pile.SoilLayers(i), Pile.w(i), BH.ProjectInfo, TopW, Pile.c(i))
+                    SptAnalysis.BoringRecord.SetEffectiveCohesionMudstonesEtc(Pile.SoilLayers(i), Pile.w(i), BH.ProjectInfo, TopW, Pile.c(i))
                 End If
 
                 If Pile.SoilLayers(i).SoilType = 0 AndAlso theAnalysisPrefs.Soil_EstimateSu_FromSPT = True AndAlso Pile.SoilLayers(i).FrictionAngle = 0 Then
@@ -273,7 +273,7 @@ Partial Module PileAnalysisModule4
         End Sub
 
         Public Sub AdjustStressDesignShearCPT_EC7(ByVal PileIndex As Integer, ByRef BH As SummaryTableBuilder.DesignSection, ByRef BHcpt As CptSounding, ByRef TopW As SoilCodeSet, ByRef Pile As PileResultCopier.StressPoint, ByRef BucketBase As Double, ByRef myHP As CodeTables.PileModel)
-            Dim ClsEC7 As New PileCapacity
+            Dim ClsEC7 As New PileCapacityCalculations.PileCapacity
             Dim i As Integer
             For i = 0 To Pile.SoilLayers.GetUpperBound(0)
                 If Pile.SoilLayers(i).qC >= 0 Then

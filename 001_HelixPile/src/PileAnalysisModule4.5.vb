@@ -2,7 +2,7 @@ Partial Friend Module PileAnalysisModule4
     Partial Public Class PileAnalyzer
 
         Public Sub CalculateCapacities_Helical(ByRef proj As ProjectModel, ByRef pro As SummaryTableBuilder.DesignSection, ByRef Sim As CodeTables.PileModel, ByRef calcOptions As PileAnalysisSettings, ByRef Stage As Integer, ByRef Nodes() As HelicalAnchor, ByRef bore As BoringHelpers.Boring, ByRef soilLayers As List(Of EarthPressure.SoilLayer2), ByRef lg As FractionBuilder, ByRef SoilCalcs As PileAnalysis, ByVal CalcCritSurf As Boolean, Optional ByVal PrintFactors As Boolean = False, Optional ByRef zmin As Double = 1, Optional ByRef zmax As Double = 1)
-            Dim tiebackItem As Tieback
+            Dim tiebackItem As Calculations.Tieback
             Dim LoadsList1 As New SoilCodeSet
             With LoadsList1
                 .ResetCases(BinaryResources.GetInt(1))

@@ -66,7 +66,7 @@ Module PileCapacityStatic
             Else
                 ' Both cu and the stress are moved into GetInt(3) units, so the difference under
                 ' the root combines like units.
-                convert = DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
+                convert = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 cu_Soil_target *= convert
                 Vertical_Effective_Calc *= convert
                 Vertical_Effective_Calc *= BinaryResources.GetDouble(240)
@@ -86,7 +86,7 @@ Module PileCapacityStatic
             Dim qsi As Double = fs * Math.Sqrt(BinaryResources.GetDouble(87) * Vertical_Effective_Calc - cu_Soil_target / BinaryResources.GetDouble(97))
 
             If getunitsystem.UnitSystem <> BinaryResources.GetInt(3) Then
-                convert = DetermineUnitConvertorStress(BinaryResources.GetInt(3), getunitsystem.UnitSystem)
+                convert = UnitConversions.DetermineUnitConvertorStress(BinaryResources.GetInt(3), getunitsystem.UnitSystem)
                 qsi *= convert
             End If
 
@@ -125,7 +125,7 @@ Module PileCapacityStatic
             If getunitsystem.UnitSystem = BinaryResources.GetInt(3) Then
                 Vertical_Effective_Calc *= BinaryResources.GetDouble(240)
             Else
-                convert = DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
+                convert = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 Vertical_Effective_Calc *= convert
                 Vertical_Effective_Calc *= BinaryResources.GetDouble(240)
             End If
@@ -142,7 +142,7 @@ Module PileCapacityStatic
 
 
             If getunitsystem.UnitSystem <> BinaryResources.GetInt(3) Then
-                convert = DetermineUnitConvertorStress(BinaryResources.GetInt(3), getunitsystem.UnitSystem)
+                convert = UnitConversions.DetermineUnitConvertorStress(BinaryResources.GetInt(3), getunitsystem.UnitSystem)
                 qsi *= convert
             End If
 
@@ -204,7 +204,7 @@ Module PileCapacityStatic
             If getunitsystem.UnitSystem = BinaryResources.GetInt(3) Then
                 Vertical_Effective_Calc *= BinaryResources.GetDouble(240)
             Else
-                convert = DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
+                convert = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 cu_Soil_target *= convert
                 Vertical_Effective_Calc *= convert
                 Vertical_Effective_Calc *= BinaryResources.GetDouble(240)
@@ -220,7 +220,7 @@ Module PileCapacityStatic
             Dim qbi As Double = qb * Math.Sqrt(BinaryResources.GetDouble(87) * Vertical_Effective_Calc - cu_Soil_target / BinaryResources.GetDouble(97))
 
             If getunitsystem.UnitSystem <> BinaryResources.GetInt(3) Then
-                convert = DetermineUnitConvertorStress(BinaryResources.GetInt(3), getunitsystem.UnitSystem)
+                convert = UnitConversions.DetermineUnitConvertorStress(BinaryResources.GetInt(3), getunitsystem.UnitSystem)
                 qbi *= convert
             End If
 
@@ -241,7 +241,7 @@ Module PileCapacityStatic
             If getunitsystem.UnitSystem = BinaryResources.GetInt(3) Then
                 Vertical_Effective_Calc *= BinaryResources.GetDouble(240)
             Else
-                convert = DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
+                convert = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 Vertical_Effective_Calc *= convert
                 Vertical_Effective_Calc *= BinaryResources.GetDouble(240)
             End If
@@ -256,7 +256,7 @@ Module PileCapacityStatic
 
 
             If getunitsystem.UnitSystem <> BinaryResources.GetInt(3) Then
-                convert = DetermineUnitConvertorStress(BinaryResources.GetInt(3), getunitsystem.UnitSystem)
+                convert = UnitConversions.DetermineUnitConvertorStress(BinaryResources.GetInt(3), getunitsystem.UnitSystem)
                 qbi *= convert
             End If
 

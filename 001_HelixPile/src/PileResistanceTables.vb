@@ -142,7 +142,7 @@ Module PileResistanceTables
             ' divides by qut_value whichever branch ran.
             Dim qut_value As Double = BinaryResources.GetDouble(9)
             If getunitsystem.UnitSystem <> BinaryResources.GetInt(3) Then
-                qut_value = DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
+                qut_value = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 qut_val *= qut_value
             End If
             ' The vertical effective stress is passed on unconverted, whatever the project's unit
@@ -158,7 +158,7 @@ Module PileResistanceTables
 
             Dim fs_value As Double = BinaryResources.GetDouble(9)
             If getunitsystem.UnitSystem <> BinaryResources.GetInt(3) Then
-                fs_value = DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
+                fs_value = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 fs_val *= fs_value
             End If
             ' Dividing by fs_value reverses the scaling applied to fs_val, so the result comes
@@ -175,7 +175,7 @@ Module PileResistanceTables
 
             Dim qut_value As Double = BinaryResources.GetDouble(9)
             If getunitsystem.UnitSystem <> BinaryResources.GetInt(3) Then
-                qut_value = DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
+                qut_value = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 qut_val *= qut_value
             End If
             Return GetBearingCapacity_Table3_KPa(qut_val, α, Vertical_Effective_Stress_kN_m2) / qut_value
@@ -190,7 +190,7 @@ Module PileResistanceTables
 
             Dim fs_value As Double = BinaryResources.GetDouble(9)
             If getunitsystem.UnitSystem <> BinaryResources.GetInt(3) Then
-                fs_value = DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
+                fs_value = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 fs_val *= fs_value
             End If
             Return GetOuterSkinFriction_Table4_KPa(fs_val, α, Vertical_Effective_Stress_kN_m2) / fs_value
@@ -204,7 +204,7 @@ Module PileResistanceTables
 
             Dim fs_value As Double = BinaryResources.GetDouble(9)
             If getunitsystem.UnitSystem <> BinaryResources.GetInt(3) Then
-                fs_value = DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
+                fs_value = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 fs_val *= fs_value
             End If
             ' Inner friction uses the same round trip. Only the _Kpa routine differs from the
@@ -224,7 +224,7 @@ Module PileResistanceTables
 
             Dim unit_stress_convert As Double = BinaryResources.GetDouble(9)
             If getunitsystem.UnitSystem <> BinaryResources.GetInt(3) Then
-                unit_stress_convert = DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
+                unit_stress_convert = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 qu_val *= unit_stress_convert
             End If
 
@@ -245,7 +245,7 @@ Module PileResistanceTables
 
             Dim unit_stress_convert As Double = BinaryResources.GetDouble(9)
             If getunitsystem.UnitSystem <> BinaryResources.GetInt(3) Then
-                unit_stress_convert = DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
+                unit_stress_convert = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 qs_val *= unit_stress_convert
             End If
             Dim Return_val As Double = GetBoredPileSkinFriction_NonCohesive_Kpa(qs_val, Vertical_Effective_Stress_kN_m2)
@@ -265,7 +265,7 @@ Module PileResistanceTables
 
             Dim unit_stress_convert As Double = BinaryResources.GetDouble(9)
             If getunitsystem.UnitSystem <> BinaryResources.GetInt(3) Then
-                unit_stress_convert = DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
+                unit_stress_convert = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 qu_val *= unit_stress_convert
             End If
 
@@ -288,7 +288,7 @@ Module PileResistanceTables
 
             Dim unit_stress_convert As Double = BinaryResources.GetDouble(9)
             If getunitsystem.UnitSystem <> BinaryResources.GetInt(3) Then
-                unit_stress_convert = DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
+                unit_stress_convert = UnitConversions.DetermineUnitConvertorStress(getunitsystem.UnitSystem, BinaryResources.GetInt(3))
                 qs_val *= unit_stress_convert
             End If
             Dim Return_val As Double = GetBoredPileSkinFriction_Cohesive_Kpa(qs_val, Vertical_Effective_Stress_kN_m2)

@@ -15,17 +15,17 @@ Class optimization_problem
     End Sub
 
     Sub runDs()
-        Dim ds(999) As DesignSection
+        Dim ds(999) As SummaryTableBuilder.DesignSection
 
         For m = 0 To 999
-            ds(m) = New DesignSection
+            ds(m) = New SummaryTableBuilder.DesignSection
         Next
         Dim tnow1 As Date = Now
         ' Copies DesignSections(0), which must exist, into all 1000 entries and times it; names
         ' count from 1, indexes from 0.
         For p = 1 To 1000
             ds(p - 1).Name = "population id " & p
-            Copy_DesignSection(DesignSections(0), ds(p - 1), True, True, True, True, True, True, True, True, True, True)
+            SummaryTableBuilder.Copy_DesignSection(CountryLookup.DesignSections(0), ds(p - 1), True, True, True, True, True, True, True, True, True, True)
         Next
         Dim ElapsedTime = Now.Subtract(tnow1).TotalSeconds
     End Sub

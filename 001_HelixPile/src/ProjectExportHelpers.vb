@@ -13,13 +13,13 @@ Module ProjectExportHelpers
         Public Shared SkipSimpleSurfaces As Boolean = False
 
         Private Shared Function MyI() As ProjectInfoHelper.ProjectInfo2
-            Return Project3D.GeneralInfo
+            Return CountryLookup.Project3D.GeneralInfo
         End Function
 
         Public Sub New()
-            Me.mWallPerimeters = Project3D.WallPerimeters
-            Me.mDesignSections = Project3D.DesignSections
-            Me.mWalls = Project3D.Walls
+            Me.mWallPerimeters = CountryLookup.Project3D.WallPerimeters
+            Me.mDesignSections = CountryLookup.Project3D.DesignSections
+            Me.mWalls = CountryLookup.Project3D.Walls
         End Sub
 
         Public Function ExtractProject(ByRef dxMain As ProjectModel) As DeepExProject
@@ -275,10 +275,10 @@ Module ProjectExportHelpers
 
 
         Private Sub ExportGlobalSettingsToProject(ByRef dxPro As DeepExProject)
-            mDB.ProjectExtends.ExtendsMin = New Vertex(Project3D.GeneralInfo.Left, 0, Project3D.GeneralInfo.Bottom)
-            mDB.ProjectExtends.ExtendsMax = New Vertex(Project3D.GeneralInfo.Right, 0, Project3D.GeneralInfo.Top)
+            mDB.ProjectExtends.ExtendsMin = New Vertex(CountryLookup.Project3D.GeneralInfo.Left, 0, CountryLookup.Project3D.GeneralInfo.Bottom)
+            mDB.ProjectExtends.ExtendsMax = New Vertex(CountryLookup.Project3D.GeneralInfo.Right, 0, CountryLookup.Project3D.GeneralInfo.Top)
 
-            mDB.GlobalSettings.UnitSystem = Project3D.GeneralInfo.UnitSystem
+            mDB.GlobalSettings.UnitSystem = CountryLookup.Project3D.GeneralInfo.UnitSystem
         End Sub
 
         Private Sub ExportLegacySurfacesToModel(ByRef model As SiteModelDx, designsecindex As Integer)
@@ -331,11 +331,11 @@ Module ProjectExportHelpers
         End Sub
 
         Private Sub ExportWallTemplatesToProject(ByRef dxPro As DeepExProject)
-            For Each wSection As WallSectionDx In Project3D.DxLink.GetSectionsAsList
+            For Each wSection As WallSectionDx In CountryLookup.Project3D.DxLink.GetSectionsAsList
                 mDB.AddWallSection(wSection)
             Next
 
-            For Each wTemp As WallTemplateDx In Project3D.DxLink.GetTemplatesAsList
+            For Each wTemp As WallTemplateDx In CountryLookup.Project3D.DxLink.GetTemplatesAsList
                 mDB.AddWallTemplate(wTemp)
             Next
         End Sub
@@ -408,10 +408,10 @@ Module ProjectExportHelpers
                     dxPro.GlobalProjectDB.UpdateBeamSection(_BeamSecDx)
                 End If
             Next
-            For bi As Integer = 0 To Project3D.Walls.Length - 1
-                If WallTypeCatalog.WallTypeClasses(Project3D.Walls(bi).WallTypeClassIndex).HasCover Then
-                    Dim beamHolo As SteelBeamXml.SteelBeamSection = Project3D.Walls(bi).Beam
-                    Dim tag As String = LegacyProjectImporter.ProjectHelpers.GetBeamSectionTag(Project3D.Walls(bi).Tag, 3)
+            For bi As Integer = 0 To CountryLookup.Project3D.Walls.Length - 1
+                If WallTypeCatalog.WallTypeClasses(CountryLookup.Project3D.Walls(bi).WallTypeClassIndex).HasCover Then
+                    Dim beamHolo As SteelBeamXml.SteelBeamSection = CountryLookup.Project3D.Walls(bi).Beam
+                    Dim tag As String = LegacyProjectImporter.ProjectHelpers.GetBeamSectionTag(CountryLookup.Project3D.Walls(bi).Tag, 3)
                     Dim _BeamSecDx As BeamSectionDx = DeepEXBeamToHoloBeamSection(beamHolo)
                     _BeamSecDx.Tag = tag
                     dxPro.GlobalProjectDB.UpdateBeamSection(_BeamSecDx)
@@ -506,7 +506,7 @@ Module ProjectExportHelpers
             Dim tins As New List(Of List(Of ObbeNiaMark2.Dtm.sDtmVertexL))
             If model.GetStageByIndex(0) IsNot Nothing Then
                 Dim iniOutlineDTM As ObbeNiaMark2.Dtm.sDtmLite = Nothing
-                If Project3D.generateLegacy3dSurfaces And dxPro.CurrentModel.PointCollections.Count > 0 Then
+                If CountryLookup.Project3D.generateLegacy3dSurfaces And dxPro.CurrentModel.PointCollections.Count > 0 Then
                     deepMain.TopoSurfaces(0).GetDtm()
                     Dim terrainPoints As List(Of ObbeNiaMark2.Entities.sTopoPoint) = dxPro.CurrentModel.ActivePoints.Points
                     Dim iniPPerimeter As ObbeNia.sPolylineType = Nothing
@@ -920,7 +920,7 @@ Module ProjectExportHelpers
 
         Public Shared Sub ExportBuildingsToModel(ByRef model As SiteModelDx, ByRef DxMain As ProjectModel)
             Dim nstages As Integer = model.StagesList.Count - 1
-            If Project3D.AdjacentBuilding Then
+            If CountryLookup.Project3D.AdjacentBuilding Then
                 Dim sfBuilding As WallPerimeterDx = model.GetWallPerimeterByIndex(0)
                 Dim segcount As Integer = 0
                 For Each bTyp As BuildingModel.Building In DxMain.FoundationElements
@@ -978,40 +978,40 @@ Module ProjectExportHelpers
                             .Transform.Rotation = DWaler.Transform.Rotation
                         End With
 
-                        Dim ydistax As New GraphAxisDx With {.Name = "H-distance", .UnitName = Project3D.GeneralInfo.Panel, .Direction = 0,
+                        Dim ydistax As New GraphAxisDx With {.Name = "H-distance", .UnitName = CountryLookup.Project3D.GeneralInfo.Panel, .Direction = 0,
                                                              .hasUniqueValues = True, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.L}
                         ydistax.SetValues(WalHoloRes.SpanLength)
                         graph.Axes.Add(ydistax)
 
-                        Dim yWaxis As New GraphAxisDx With {.Name = "w", .UnitName = Project3D.GeneralInfo.Material & "/" & Project3D.GeneralInfo.Panel, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.W}
+                        Dim yWaxis As New GraphAxisDx With {.Name = "w", .UnitName = CountryLookup.Project3D.GeneralInfo.Material & "/" & CountryLookup.Project3D.GeneralInfo.Panel, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.W}
                         yWaxis.SetValues(stageRes.WeightI, stageRes.WeightJ)
                         graph.Axes.Add(yWaxis)
 
-                        Dim yQLaxis As New GraphAxisDx With {.Name = "Ql", .UnitName = Project3D.GeneralInfo.Material, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.QL}
+                        Dim yQLaxis As New GraphAxisDx With {.Name = "Ql", .UnitName = CountryLookup.Project3D.GeneralInfo.Material, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.QL}
                         yQLaxis.SetValues(stageRes.QL)
                         graph.Axes.Add(yQLaxis)
 
-                        Dim yMaxis As New GraphAxisDx With {.Name = "M", .UnitName = Project3D.GeneralInfo.Packaging, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.M}
+                        Dim yMaxis As New GraphAxisDx With {.Name = "M", .UnitName = CountryLookup.Project3D.GeneralInfo.Packaging, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.M}
                         yMaxis.SetValues(stageRes.MI, stageRes.MJ)
                         graph.Axes.Add(yMaxis)
 
-                        Dim yVaxis As New GraphAxisDx With {.Name = "V", .UnitName = Project3D.GeneralInfo.Material, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.V}
+                        Dim yVaxis As New GraphAxisDx With {.Name = "V", .UnitName = CountryLookup.Project3D.GeneralInfo.Material, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.V}
                         yVaxis.SetValues(stageRes.VI, stageRes.VJ)
                         graph.Axes.Add(yVaxis)
 
-                        Dim yPaxis As New GraphAxisDx With {.Name = "P", .UnitName = Project3D.GeneralInfo.Material, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.P}
+                        Dim yPaxis As New GraphAxisDx With {.Name = "P", .UnitName = CountryLookup.Project3D.GeneralInfo.Material, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.P}
                         yPaxis.SetValues(stageRes.PI, stageRes.PJ)
                         graph.Axes.Add(yPaxis)
 
-                        Dim yDYaxis As New GraphAxisDx With {.Name = "Dy", .UnitName = Project3D.GeneralInfo.Finish, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.DY}
+                        Dim yDYaxis As New GraphAxisDx With {.Name = "Dy", .UnitName = CountryLookup.Project3D.GeneralInfo.Finish, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.DY}
                         yDYaxis.SetValues(stageRes.DYI, stageRes.DYJ)
                         graph.Axes.Add(yDYaxis)
 
-                        Dim yMcapAxis As New GraphAxisDx With {.Name = "Mcap", .UnitName = Project3D.GeneralInfo.Packaging, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.Mcap}
+                        Dim yMcapAxis As New GraphAxisDx With {.Name = "Mcap", .UnitName = CountryLookup.Project3D.GeneralInfo.Packaging, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.Mcap}
                         yMcapAxis.SetValues(stageRes.McapL, stageRes.McapR)
                         graph.Axes.Add(yMcapAxis)
 
-                        Dim yVcapAxis As New GraphAxisDx With {.Name = "Vcap", .UnitName = Project3D.GeneralInfo.Material, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.Vcap}
+                        Dim yVcapAxis As New GraphAxisDx With {.Name = "Vcap", .UnitName = CountryLookup.Project3D.GeneralInfo.Material, .hasBeforeAfterValues = True, .Direction = 1, .Style = 1, .GraphType = GraphDx.GraphAxisDefinitions.WalesResults.Vcap}
                         yVcapAxis.SetValues(stageRes.VcapL, stageRes.VcapR)
                         graph.Axes.Add(yVcapAxis)
 
@@ -1190,7 +1190,7 @@ Module ProjectExportHelpers
             Dim CorrectedElevationTop As Double = wallholo.S
             Dim CorrectedElevationMid As Double = wallholo.S
             Dim CorrectedElevationBot As Double = wallholo.S
-            Dim LoffVert As Double = BinaryResources.GetDouble(43) * wallholo.Beam.tf * Project3D.GeneralInfo.Span
+            Dim LoffVert As Double = BinaryResources.GetDouble(43) * wallholo.Beam.tf * CountryLookup.Project3D.GeneralInfo.Span
 
             If wallholo.LagType = 1 Then
                 LoffVert = 0
@@ -1202,16 +1202,16 @@ Module ProjectExportHelpers
             Select Case wallholo.WallTypeClassIndex
                 Case 0
                     CorrectedElevationMid -= LoffVert
-                    CorrectedElevationBot -= wallholo.Diaphragm(0).FlangeWidth * Project3D.GeneralInfo.Span
+                    CorrectedElevationBot -= wallholo.Diaphragm(0).FlangeWidth * CountryLookup.Project3D.GeneralInfo.Span
                 Case 1
-                    CorrectedElevationMid = CorrectedElevationMid - wallholo.Beam.bf * Project3D.GeneralInfo.Span + LoffVert
-                    CorrectedElevationBot -= wallholo.Beam.tw * Project3D.GeneralInfo.Span
+                    CorrectedElevationMid = CorrectedElevationMid - wallholo.Beam.bf * CountryLookup.Project3D.GeneralInfo.Span + LoffVert
+                    CorrectedElevationBot -= wallholo.Beam.tw * CountryLookup.Project3D.GeneralInfo.Span
                 Case 2, 3
                     CorrectedElevationMid -= LoffVert
-                    CorrectedElevationBot -= wallholo.Beam.D * Project3D.GeneralInfo.Span
+                    CorrectedElevationBot -= wallholo.Beam.D * CountryLookup.Project3D.GeneralInfo.Span
                 Case 4
-                    CorrectedElevationMid = CorrectedElevationMid - (wallholo.Beam.bf + wallholo.ChannelOffset) * Project3D.GeneralInfo.Span + LoffVert
-                    CorrectedElevationBot -= wallholo.Beam.tw * Project3D.GeneralInfo.Span
+                    CorrectedElevationMid = CorrectedElevationMid - (wallholo.Beam.bf + wallholo.ChannelOffset) * CountryLookup.Project3D.GeneralInfo.Span + LoffVert
+                    CorrectedElevationBot -= wallholo.Beam.tw * CountryLookup.Project3D.GeneralInfo.Span
                 Case 6
                     CorrectedElevationMid -= LoffVert
                     CorrectedElevationBot -= wallholo.Width
@@ -1860,7 +1860,7 @@ Module ProjectExportHelpers
             Dim h As Double = BinaryResources.GetDouble(17)
             Dim nodeStartEndList As New List(Of NodeTools.Node)
             With StrutHolo
-                nodeStartEndList = .GetStartEndNodes(0, nodeList, Project3D.GeneralInfo, Walers, False, deepMain, False, False)
+                nodeStartEndList = .GetStartEndNodes(0, nodeList, CountryLookup.Project3D.GeneralInfo, Walers, False, deepMain, False, False)
             End With
             If nodeStartEndList.Count = 2 Then
                 nodeI = NodeToVertexDX(nodeStartEndList(0))
@@ -2144,7 +2144,7 @@ Module ProjectExportHelpers
 
             'Slab Properties
             Dim slabSStructHOlo As SectionModule.ConcreteSection = deepMain.Slabs(SlabHolo.SL_Index)
-            Dim h As Double = slabSStructHOlo.Height * Project3D.GeneralInfo.Span
+            Dim h As Double = slabSStructHOlo.Height * CountryLookup.Project3D.GeneralInfo.Span
             Dim t As Double = SlabHolo.GetTopElevation(deepMain.TopoSurfaces, deepMain.DesignSections, deepMain)
 
             Dim perimNodes As List(Of Vertex) = PerimeterToVertexList(deepMain.Perimeters(SlabHolo.PER_Index), deepMain)
@@ -2159,7 +2159,7 @@ Module ProjectExportHelpers
             slabPerimeterholo.isClosed = True
             Dim slabType As New DeepExLink.SlabTypeDx : slabType.Transform = New TransformDx
 
-            slabType.Dimension = New Vertex(slabSStructHOlo.FlangeWidth * Project3D.GeneralInfo.Span, BinaryResources.GetDouble(9), h)
+            slabType.Dimension = New Vertex(slabSStructHOlo.FlangeWidth * CountryLookup.Project3D.GeneralInfo.Span, BinaryResources.GetDouble(9), h)
 
             slabType.Name = SlabHolo.Name
             slabType.CustomGeneratorLine = slabPerimeterholo
@@ -2244,7 +2244,7 @@ Module ProjectExportHelpers
                 nAnc.Tag = ancHolo.Tag
                 nAnc.Type = 0
                 ancHolo.TB_Index = Math.Min(ancHolo.TB_Index, deepMain.Slots.GetUpperBound(0))
-                nAnc.Dimension.y = deepMain.Slots(ancHolo.TB_Index).Dfix * Project3D.GeneralInfo.Span
+                nAnc.Dimension.y = deepMain.Slots(ancHolo.TB_Index).Dfix * CountryLookup.Project3D.GeneralInfo.Span
                 nAnc.Dimension.z = nAnc.Dimension.y
 
                 SetSupportConnections(nAnc, ancHolo, deepMain)
@@ -2288,7 +2288,7 @@ Module ProjectExportHelpers
             If fdHolo.Piles.Count > 0 Then
                 For vpoles As Integer = 0 To fdHolo.Piles.Count - 1
                     Dim polItem As New WallItemDx
-                    polItem.Dimension.x = fdHolo.Piles(vpoles).a.oen.GetDiameterBasic(0, Project3D)
+                    polItem.Dimension.x = fdHolo.Piles(vpoles).a.oen.GetDiameterBasic(0, CountryLookup.Project3D)
                     polItem.Dimension.y = polItem.Dimension.x
                     polItem.Dimension.z = fdHolo.Piles(vpoles).a.GetLength()
                     polItem.useLocalDef = True
@@ -2310,13 +2310,13 @@ Module ProjectExportHelpers
         Public Shared Function GetBearingPlateTypeDXfromBearingPlate(ByRef bearingPlateholo As SlopeStability2.BearingPlate) As BearingPlateDX
             Dim nBearingPlate As New BearingPlateDX
             nBearingPlate.Tag = bearingPlateholo.TAG : nBearingPlate.Name = bearingPlateholo.Name
-            nBearingPlate.h = bearingPlateholo.Width * Project3D.GeneralInfo.Span
+            nBearingPlate.h = bearingPlateholo.Width * CountryLookup.Project3D.GeneralInfo.Span
             If bearingPlateholo.ShapeType = 0 Then
                 nBearingPlate.b = nBearingPlate.h
             Else
-                nBearingPlate.b = bearingPlateholo.Btop * Project3D.GeneralInfo.Span
+                nBearingPlate.b = bearingPlateholo.Btop * CountryLookup.Project3D.GeneralInfo.Span
             End If
-            nBearingPlate.t = bearingPlateholo.Thickness * Project3D.GeneralInfo.Span
+            nBearingPlate.t = bearingPlateholo.Thickness * CountryLookup.Project3D.GeneralInfo.Span
             Return nBearingPlate
         End Function
 

@@ -282,7 +282,7 @@ Partial Module MOD_PyPile
                 FileOpen(2, tclsavedir & "disphist.out", OpenMode.Output)
 
                 For i = 1 To lateralinfo.DX.GetUpperBound(0) + 1
-                    Dim value As Double = lateralinfo.DX(i - 1) * GeneralInfo.ConvDX
+                    Dim value As Double = lateralinfo.DX(i - 1) * MOD_3D_Project.GeneralInfo.ConvDX
                     ' A zero target is written as 0.0000001 so that no entry in the displacement
                     ' history is exactly zero.
                     If value = 0 Then value = 0.0000001

@@ -104,9 +104,9 @@ Partial Module MOD_PyPile
         ''' + Depth0, so z = 4 with Depth0 = 1 passes 5 and 3.
         ''' </summary>
         Public Function getSPTlayer(ByRef StressVtotal As Single, soil As MODsoils.Soil, z As Single)
-            Dim convC As Double = GeneralInfo().ConvC
-            Dim convG As Double = GeneralInfo().ConvG
-            Dim convFsub As Double = GeneralInfo().ConvFSUB
+            Dim convC As Double = MOD_3D_Project.GeneralInfo().ConvC
+            Dim convG As Double = MOD_3D_Project.GeneralInfo().ConvG
+            Dim convFsub As Double = MOD_3D_Project.GeneralInfo().ConvFSUB
             Select Case soil.PYmodel
                 Case 0
                     Dim p As New SandAPI
@@ -173,11 +173,11 @@ Partial Module MOD_PyPile
         Public Function WithinPerimeterTop(ByRef xp As Double, ByRef yp As Double)
             ' True when the point is inside or on the radius of the first section, Li(0), with a
             ' 0.0001 tolerance. Li must hold at least one section.
-            Return (CDbl(NonHelicalSections(Li(0).NonHelicalIndex).getD * GeneralInfo().ConvDX / 2) - Math.Sqrt((xp - Xinit) ^ 2 + (yp - Yinit) ^ 2) >= -0.0001)
+            Return (CDbl(ModMain.NonHelicalSections(Li(0).NonHelicalIndex).getD * MOD_3D_Project.GeneralInfo().ConvDX / 2) - Math.Sqrt((xp - Xinit) ^ 2 + (yp - Yinit) ^ 2) >= -0.0001)
         End Function
         Public Function getPerimeterSegments() As List(Of meshNodePY)
             Dim nodes As New List(Of meshNodePY) 'nodes defining Pile cross section
-            Dim R As Double = NonHelicalSections(Li(0).NonHelicalIndex).getD * GeneralInfo().ConvDX / 2
+            Dim R As Double = ModMain.NonHelicalSections(Li(0).NonHelicalIndex).getD * MOD_3D_Project.GeneralInfo().ConvDX / 2
             ' k runs from 0 to 12, giving 13 nodes. The last node repeats the first at 2π, which
             ' closes 12 segments.
             For k = 0 To 12
@@ -193,7 +193,7 @@ Partial Module MOD_PyPile
         Public Sub AddSectionMesh(ByRef mesh As meshGMSH, ByRef xc As Double, ByRef yc As Double, ByRef lm As Double)
             Dim Loadedradii As New List(Of Double)
             For i = 0 To Li.Count - 1
-                Dim R As Double = NonHelicalSections(Me.Li(i).NonHelicalIndex).getD * GeneralInfo().ConvDX / 2
+                Dim R As Double = ModMain.NonHelicalSections(Me.Li(i).NonHelicalIndex).getD * MOD_3D_Project.GeneralInfo().ConvDX / 2
                 Dim exists As Boolean = False
                 For k = 0 To Loadedradii.Count - 1
                     If (Loadedradii(k) = R) Then exists = True
@@ -224,7 +224,7 @@ Partial Module MOD_PyPile
         Public Sub addMeshField(ByRef mesh As meshGMSH, ByRef xc As Double, ByRef yc As Double, ByRef lm As Double, Optional ByRef minmeshPile As Double = 0)
             For i = 0 To Li.Count - 1
                 Dim segms As New List(Of Integer)
-                Dim R As Double = NonHelicalSections(Me.Li(i).NonHelicalIndex).getD * GeneralInfo().ConvDX / 2
+                Dim R As Double = ModMain.NonHelicalSections(Me.Li(i).NonHelicalIndex).getD * MOD_3D_Project.GeneralInfo().ConvDX / 2
                 Dim dtarget = Math.Min(lm, R / 2)
                 For k = 0 To mesh.arcsegments.Count - 1
                     If (mesh.arcsegments(k).Active = True) Then

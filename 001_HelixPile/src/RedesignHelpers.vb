@@ -113,8 +113,8 @@ Module RedesignHelpers
             w.WriteElementString("", CStr(SLB_Increase))
             w.WriteElementString("", CStr(SLB_Smax))
             w.WriteElementString("", CStr(SLB_Smin))
-            WriteRebarToXML(w, "", SLB_MaxBar, "")
-            WriteRebarToXML(w, "", SLB_MinBar, "")
+            SlabDesign.WriteRebarToXML(w, "", SLB_MaxBar, "")
+            SlabDesign.WriteRebarToXML(w, "", SLB_MinBar, "")
             w.WriteElementString("", CStr(TB_Lmax))
             w.WriteElementString("", CStr(TB_Lmin))
             w.WriteElementString("", CStr(TB_DL))
@@ -122,8 +122,8 @@ Module RedesignHelpers
             w.WriteElementString("", CStr(WL_SLW_Increase))
             w.WriteElementString("", CStr(WL_SLW_Dmax))
             w.WriteElementString("", CStr(WL_SLW_DT))
-            WriteRebarToXML(w, "", WL_MaxBar, "")
-            WriteRebarToXML(w, "", WL_MinBar, "")
+            SlabDesign.WriteRebarToXML(w, "", WL_MaxBar, "")
+            SlabDesign.WriteRebarToXML(w, "", WL_MinBar, "")
             w.WriteElementString("", CStr(WL_SP_KeepWithinLimits))
             w.WriteElementString("", CStr(WL_SP_Dplus))
             w.WriteElementString("", CStr(WL_SP_Dminus))
@@ -250,11 +250,11 @@ Module RedesignHelpers
                 a.WL_SP_Dplus = BinaryResources.GetDouble(83)
                 a.WL_SP_KeepWithinLimits = False
                 a.Toe_DL = BinaryResources.GetDouble(9)
-                a.WL_MinBar = RebarFrom(Rebars(), "3Ø20 [m=9.68kg/m ; A=9.42cm²]")
-                a.WL_MaxBar = RebarFrom(Rebars(), "3Ø32 [m=19.88kg/m ; A=24.13cm²]")
+                a.WL_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø20 [m=9.68kg/m ; A=9.42cm²]")
+                a.WL_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø32 [m=19.88kg/m ; A=24.13cm²]")
 
-                a.SLB_MinBar = RebarFrom(Rebars(), "T6 Ø18 [m=2.83kg/m ; A=4.91cm²]")
-                a.SLB_MaxBar = RebarFrom(Rebars(), "3Ø32 [m=19.88kg/m ; A=24.13cm²]")
+                a.SLB_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "T6 Ø18 [m=2.83kg/m ; A=4.91cm²]")
+                a.SLB_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø32 [m=19.88kg/m ; A=24.13cm²]")
             Case UnitSystemEnum.US_Kip_In
                 a.STR_KeepSame = False
                 a.STR_Dplus = BinaryResources.GetDouble(15)
@@ -287,11 +287,11 @@ Module RedesignHelpers
                 a.WL_SP_Dplus = BinaryResources.GetDouble(60)
                 a.WL_SP_KeepWithinLimits = False
                 a.Toe_DL = BinaryResources.GetDouble(17)
-                a.WL_MinBar = RebarFrom(Rebars(), "3#6(19mm) [m=1.29lb/ft ; A=0.30in²]")
-                a.WL_MaxBar = RebarFrom(Rebars(), "3#10(32mm) [m=3.90lb/ft ; A=1.18in²]")
+                a.WL_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3#6(19mm) [m=1.29lb/ft ; A=0.30in²]")
+                a.WL_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3#10(32mm) [m=3.90lb/ft ; A=1.18in²]")
 
-                a.SLB_MinBar = RebarFrom(Rebars(), "3#6(19mm) [m=1.29lb/ft ; A=0.30in²]")
-                a.SLB_MaxBar = RebarFrom(Rebars(), "2#14(43mm) [m=8.43lb/ft ; A=2.79in²]")
+                a.SLB_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3#6(19mm) [m=1.29lb/ft ; A=0.30in²]")
+                a.SLB_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "2#14(43mm) [m=8.43lb/ft ; A=2.79in²]")
             Case Is > UnitSystemEnum.US_Kip_In
                 'Steel Supports
                 a.STR_KeepSame = False
@@ -325,10 +325,10 @@ Module RedesignHelpers
                 a.WL_SP_Dplus = BinaryResources.GetDouble(60) * ProjInfo.Scale / BinaryResources.GetDouble(88)
                 a.WL_SP_KeepWithinLimits = False
                 a.Toe_DL = BinaryResources.GetDouble(17)
-                a.WL_MinBar = RebarFrom(Rebars(), "3#6(19mm) [m=1.29lb/ft ; A=0.30in²]")
-                a.WL_MaxBar = RebarFrom(Rebars(), "3#10(32mm) [m=3.90lb/ft ; A=1.18in²]")
-                a.SLB_MinBar = RebarFrom(Rebars(), "3#6(19mm) [m=1.29lb/ft ; A=0.30in²]")
-                a.SLB_MaxBar = RebarFrom(Rebars(), "2#14(43mm) [m=8.43lb/ft ; A=2.79in²]")
+                a.WL_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3#6(19mm) [m=1.29lb/ft ; A=0.30in²]")
+                a.WL_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3#10(32mm) [m=3.90lb/ft ; A=1.18in²]")
+                a.SLB_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3#6(19mm) [m=1.29lb/ft ; A=0.30in²]")
+                a.SLB_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "2#14(43mm) [m=8.43lb/ft ; A=2.79in²]")
 
         End Select
 
@@ -424,23 +424,23 @@ Module RedesignHelpers
                     Pana
 
         If m >= BinaryResources.GetDouble(205) Then
-            s += RebarToString(a.WL_MaxBar, Vt)
-            s += RebarToString(a.WL_MinBar, Vt)
-            s += RebarToString(a.SLB_MaxBar, Vt)
-            s += RebarToString(a.SLB_MinBar, Vt)
+            s += SlabDesign.RebarToString(a.WL_MaxBar, Vt)
+            s += SlabDesign.RebarToString(a.WL_MinBar, Vt)
+            s += SlabDesign.RebarToString(a.SLB_MaxBar, Vt)
+            s += SlabDesign.RebarToString(a.SLB_MinBar, Vt)
         Else
 
             Select Case ProjInfo.UnitSystem
                 Case Is > UnitSystemEnum.CH_KN_M
-                    a.WL_MinBar = RebarFrom(Rebars(), "3Ø20 [m=9.63kg/m ; A=9.42cm²] (Rebar Torkret)")
-                    a.WL_MaxBar = RebarFrom(Rebars(), "3Ø32 [m=19.98kg/m ; A=24.13cm²] (Rebar Torkret)")
-                    a.SLB_MinBar = RebarFrom(Rebars(), "T6 Ø18 [m=2.89kg/m ; A=4.91cm²] (Rebar Torkret)")
-                    a.SLB_MaxBar = RebarFrom(Rebars(), "3Ø32 [m=19.98kg/m ; A=24.13cm²] (Rebar Torkret)")
+                    a.WL_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø20 [m=9.63kg/m ; A=9.42cm²] (Rebar Torkret)")
+                    a.WL_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø32 [m=19.98kg/m ; A=24.13cm²] (Rebar Torkret)")
+                    a.SLB_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "T6 Ø18 [m=2.89kg/m ; A=4.91cm²] (Rebar Torkret)")
+                    a.SLB_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø32 [m=19.98kg/m ; A=24.13cm²] (Rebar Torkret)")
                 Case Else
-                    a.WL_MinBar = RebarFrom(Rebars(), "3#6(19mm) [m=1.29lb/ft ; A=0.30in²] (Rebar Torkret)")
-                    a.WL_MaxBar = RebarFrom(Rebars(), "2#14(43mm) [m=8.43lb/ft ; A=2.79in²] (Rebar Torkret)")
-                    a.SLB_MinBar = RebarFrom(Rebars(), "T2 #6(19mm) [m=0.42lb/ft ; A=0.05in²] (Rebar Torkret)")
-                    a.SLB_MaxBar = RebarFrom(Rebars(), "2#14(43mm) [m=8.43lb/ft ; A=2.79in²] (Rebar Torkret)")
+                    a.WL_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3#6(19mm) [m=1.29lb/ft ; A=0.30in²] (Rebar Torkret)")
+                    a.WL_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "2#14(43mm) [m=8.43lb/ft ; A=2.79in²] (Rebar Torkret)")
+                    a.SLB_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "T2 #6(19mm) [m=0.42lb/ft ; A=0.05in²] (Rebar Torkret)")
+                    a.SLB_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "2#14(43mm) [m=8.43lb/ft ; A=2.79in²] (Rebar Torkret)")
             End Select
 
         End If
@@ -546,21 +546,21 @@ Module RedesignHelpers
         y += vv.Length + 2
 
         If m >= BinaryResources.GetDouble(205) Then
-            RebarFromString(s, a.WL_MaxBar, Vt, y)
-            RebarFromString(s, a.WL_MinBar, Vt, y)
-            RebarFromString(s, a.SLB_MaxBar, Vt, y)
-            RebarFromString(s, a.SLB_MinBar, Vt, y)
+            SlabDesign.RebarFromString(s, a.WL_MaxBar, Vt, y)
+            SlabDesign.RebarFromString(s, a.WL_MinBar, Vt, y)
+            SlabDesign.RebarFromString(s, a.SLB_MaxBar, Vt, y)
+            SlabDesign.RebarFromString(s, a.SLB_MinBar, Vt, y)
         Else
             If pi.UnitSystem = UnitSystemEnum.CH_KN_M Then
-                a.WL_MinBar = RebarFrom(Rebars(), "3Ø20 [m=9.82kg/m ; A=9.42cm²] (Rebar Torkret)")
-                a.WL_MaxBar = RebarFrom(Rebars(), "3Ø32 [m=20.37kg/m ; A=24.13cm²] (Rebar Torkret)")
-                a.SLB_MinBar = RebarFrom(Rebars(), "T6 Ø18 [m=2.94kg/m ; A=4.91cm²] (Rebar Torkret)")
-                a.SLB_MaxBar = RebarFrom(Rebars(), "3Ø32 [m=20.37kg/m ; A=24.13cm²] (Rebar Torkret)")
+                a.WL_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø20 [m=9.82kg/m ; A=9.42cm²] (Rebar Torkret)")
+                a.WL_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø32 [m=20.37kg/m ; A=24.13cm²] (Rebar Torkret)")
+                a.SLB_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "T6 Ø18 [m=2.94kg/m ; A=4.91cm²] (Rebar Torkret)")
+                a.SLB_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3Ø32 [m=20.37kg/m ; A=24.13cm²] (Rebar Torkret)")
             Else
-                a.WL_MinBar = RebarFrom(Rebars(), "3#6(19mm) [m=1.31lb/ft ; A=0.30in²] (Rebar Torkret)")
-                a.WL_MaxBar = RebarFrom(Rebars(), "2#14(43mm) [m=8.58lb/ft ; A=2.79in²] (Rebar Torkret)")
-                a.SLB_MinBar = RebarFrom(Rebars(), "T2 #6(19mm) [m=0.44lb/ft ; A=0.05in²] (Rebar Torkret)")
-                a.SLB_MaxBar = RebarFrom(Rebars(), "2#14(43mm) [m=8.58lb/ft ; A=2.79in²] (Rebar Torkret)")
+                a.WL_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "3#6(19mm) [m=1.31lb/ft ; A=0.30in²] (Rebar Torkret)")
+                a.WL_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "2#14(43mm) [m=8.58lb/ft ; A=2.79in²] (Rebar Torkret)")
+                a.SLB_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "T2 #6(19mm) [m=0.44lb/ft ; A=0.05in²] (Rebar Torkret)")
+                a.SLB_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "2#14(43mm) [m=8.58lb/ft ; A=2.79in²] (Rebar Torkret)")
             End If
 
         End If
@@ -569,7 +569,7 @@ Module RedesignHelpers
             a.Toe_FS_Cantilever = BinaryResources.GetDouble(51)
         End If
         If m >= BinaryResources.GetDouble(492) Then
-            a.Toe_FS_Cantilever = GetTextToCharNew(s, y, ChrW(13))
+            a.Toe_FS_Cantilever = UnitConversions.GetTextToCharNew(s, y, ChrW(13))
         End If
 
         Return y
@@ -599,7 +599,7 @@ Module RedesignHelpers
                     MSGSelect = MsgBoxResult.Yes
                 End If
                 If MSGSelect = vbYes Then
-                    Tieback.Redesign_TiebackSupportBase(SupportID, ActiveDS, AllProjectInfo.Slots, DesignSections(ActiveDS).Walls(0).MyWall, DesignSections(ActiveDS).Walls(0).c, AllProjectInfo.Borings(DesignSections(ActiveDS).BoringIndex), DesignSections(ActiveDS).Geometry, Nothing, Nothing, AllProjectInfo.Sleeves, ColumnList(0), DesignSections, RedesignMessage, AllProjectInfo)
+                    Calculations.Tieback.Redesign_TiebackSupportBase(SupportID, ActiveDS, AllProjectInfo.Slots, DesignSections(ActiveDS).Walls(0).MyWall, DesignSections(ActiveDS).Walls(0).c, AllProjectInfo.Borings(DesignSections(ActiveDS).BoringIndex), DesignSections(ActiveDS).Geometry, Nothing, Nothing, AllProjectInfo.Sleeves, ColumnList(0), DesignSections, RedesignMessage, AllProjectInfo)
 
                     If RedesignMessage <> "" Then
                         If DoWarn = True Then
@@ -1084,7 +1084,7 @@ L0:
                 qed = AllProjectInfo.DesignSections(ActiveDS).Supports2(uu).Lfix
 
                 Try
-                    Redesigned = Tieback.Redesign_TiebackSupportGEO(uu, ActiveDS, AllProjectInfo.Slots, AllProjectInfo.Borings(AllProjectInfo.DesignSections(ActiveDS).BoringIndex), AllProjectInfo.GeneralInfo, rStageIndex, rDesignSectionIndex, AllProjectInfo.Sleeves, AllProjectInfo.DesignSections, True, True, AllProjectInfo)
+                    Redesigned = Calculations.Tieback.Redesign_TiebackSupportGEO(uu, ActiveDS, AllProjectInfo.Slots, AllProjectInfo.Borings(AllProjectInfo.DesignSections(ActiveDS).BoringIndex), AllProjectInfo.GeneralInfo, rStageIndex, rDesignSectionIndex, AllProjectInfo.Sleeves, AllProjectInfo.DesignSections, True, True, AllProjectInfo)
                 Catch ex As Exception
                     Redesigned = False
                 End Try
@@ -1149,7 +1149,7 @@ L0:
                 qed = AllProjectInfo.DesignSections(ActiveDS).Supports2(uu).Lfix
 
                 Try
-                    Redesigned = Tieback.Redesign_TiebackSupportGEOSingleDS(uu, ActiveDS, Tiebacks, AllProjectInfo.Borings(s.BoringIndex), AllProjectInfo.GeneralInfo, rStageIndex, AllProjectInfo.Sleeves, s, True, True, AllProjectInfo)
+                    Redesigned = Calculations.Tieback.Redesign_TiebackSupportGEOSingleDS(uu, ActiveDS, Tiebacks, AllProjectInfo.Borings(s.BoringIndex), AllProjectInfo.GeneralInfo, rStageIndex, AllProjectInfo.Sleeves, s, True, True, AllProjectInfo)
                 Catch ex As Exception
                     Redesigned = False
                 End Try
@@ -1233,28 +1233,28 @@ L0:
             Dim CDtE As Double = wL.RES.bm
             Dim i As Integer = 0
             Dim BarDT(3) As Double
-            Dim rbmx(2) As Rebar
+            Dim rbmx(2) As SlabDesign.Rebar
             If ProjInfo.UnitSystem = UnitSystemEnum.CH_KN_M Then
                 BarDT(0) = BinaryResources.GetDouble(15)
                 BarDT(1) = BinaryResources.GetDouble(92)
                 BarDT(2) = BinaryResources.GetDouble(93)
                 BarDT(3) = BinaryResources.GetDouble(95)
-                rbmx(0) = RebarFrom(Rebars(), "2Ø28 [m=9.87kg/m ; A=12.32cm²]")
-                rbmx(1) = RebarFrom(Rebars(), "Ø30/20 [Q-212 ; 8.48cm²]")
-                rbmx(2) = RebarFrom(Rebars(), "Ø34 [m=6.81kg/m ; A=9.08cm²]")
+                rbmx(0) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "2Ø28 [m=9.87kg/m ; A=12.32cm²]")
+                rbmx(1) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Ø30/20 [Q-212 ; 8.48cm²]")
+                rbmx(2) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "Ø34 [m=6.81kg/m ; A=9.08cm²]")
             Else
                 Dim CF As Integer = CInt(MaterialTable(1).Dx / MaterialTable(ProjInfo.UnitSystem - 1).Dx)
                 BarDT(0) = 10 * CF
                 BarDT(1) = BinaryResources.GetDouble(494) * CF
                 BarDT(2) = 15 * CF
                 BarDT(3) = BinaryResources.GetInt(76) * CF
-                rbmx(0) = RebarFrom(Rebars(), "2#8(25mm) [m=3.31lb/ft ; A=2.47in²]")
-                rbmx(1) = RebarFrom(Rebars(), "#4(13mm)/W10(W-D5) [m=0.02lb/ft ; A=0.10in²]")
-                rbmx(2) = RebarFrom(Rebars(), "#5(16mm) [m=2.27lb/ft ; A=1.82in²]")
+                rbmx(0) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "2#8(25mm) [m=3.31lb/ft ; A=2.47in²]")
+                rbmx(1) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "#4(13mm)/W10(W-D5) [m=0.02lb/ft ; A=0.10in²]")
+                rbmx(2) = SlabDesign.RebarFrom(CountryLookup.Rebars(), "#5(16mm) [m=2.27lb/ft ; A=1.82in²]")
             End If
             Dim OptBarDT() As Double
             Dim OptModulus() As Double
-            Dim OptRebars() As Rebar
+            Dim OptRebars() As SlabDesign.Rebar
             Dim ModulusOFE As Double
             Dim ModulusOFEIndex As Integer = -1
             For i = 0 To BarDT.GetUpperBound(0)

@@ -36,33 +36,33 @@ Friend Class ReinforcedConcreteSection2
     Public Sub New(ByVal sectionName)
         Me.Name = sectionName
         ConcreteId = 0
-        nameLong = Rebars(3).Name
-        nameTrans = Rebars(1).Name
+        nameLong = MOD_Concrete.Rebars(3).Name
+        nameTrans = MOD_Concrete.Rebars(1).Name
         SteelRebarId = 0
         Depth = 1000 'diameter
         CoverDepth = 150 'recoprimento
         Nlong = 17  'N° barras long
-        Along = CSng(Rebars(3).Ast)
+        Along = CSng(MOD_Concrete.Rebars(3).Ast)
         Nbundle = 1 'N° feixes
-        Atrans = Rebars(1).Ast
+        Atrans = MOD_Concrete.Rebars(1).Ast
         Strans = 200 'transversal rebar spacing
         ShearSpace = 500
         ParametrizationConcreteSection()
     End Sub
 
     Public Overrides Function CheckMaterialIndexes()
-        SteelRebarId = Math.Min(SteelRebarId, Project3D.RebarSteel.GetUpperBound(0))
-        ConcreteId = Math.Min(ConcreteId, Project3D.Concrete.GetUpperBound(0))
+        SteelRebarId = Math.Min(SteelRebarId, CountryLookup.Project3D.RebarSteel.GetUpperBound(0))
+        ConcreteId = Math.Min(ConcreteId, CountryLookup.Project3D.Concrete.GetUpperBound(0))
     End Function
 
     Public Overrides Function getE()
-        Return Concrete(ConcreteId).E
+        Return CountryLookup.Concrete(ConcreteId).E
     End Function
 
     Public Overrides Function getI(Optional ByVal a As Single = 1, Optional ByVal b As Integer = 0, Optional ByVal c As Boolean = False)
         Ieq = Math.PI / 4 * Depth ^ 2 / 16 * Depth ^ 2 * 1.1151
         If hasSteelBeams Then
-            Dim n As Single = Concrete(ConcreteId).E
+            Dim n As Single = CountryLookup.Concrete(ConcreteId).E
             Dim Ene As Single
             Dim Ixx, Iyy, delta, tttta As Single
             For i As Integer = 1 To PositionedBeams.Count
@@ -81,7 +81,7 @@ Friend Class ReinforcedConcreteSection2
                                    Optional ByVal FlangeFace As Integer = 0, Optional ByVal Reduced As Boolean = False)
         Aeq = Math.PI / 4 * Depth ^ 2
         If hasSteelBeams Then
-            Dim n As Single = Concrete(ConcreteId).E
+            Dim n As Single = CountryLookup.Concrete(ConcreteId).E
             Dim ene As Single
             For i As Integer = 1 To PositionedBeams.Count
                 If Not PositionedBeams(i - 1).IsInterior Then
@@ -97,7 +97,7 @@ Friend Class ReinforcedConcreteSection2
                                           Optional ByVal FlangeFace As Integer = 0, Optional ByVal Reduced As Boolean = False)
         Aeq = Math.PI / 4 * Depth ^ 2
         If hasSteelBeams Then
-            Dim n As Single = Concrete(ConcreteId).E
+            Dim n As Single = CountryLookup.Concrete(ConcreteId).E
             For i As Integer = 1 To PositionedBeams.Count
                 If Not PositionedBeams(i - 1).IsInterior Then
                     Aeq += PositionedBeams(i - 1).SteelSection.A
@@ -221,7 +221,7 @@ Friend Class ReinforcedConcreteSection2
                                   ByVal cut As Single, ByVal height As Single, ByVal ArrowPosition As Single,
                                   Optional ByVal reduced As Boolean = False, Optional ByVal RotationType As Integer = 0)
         GraphicsConcreteSide.define(a, a.BackColor, True, d)
-        GraphicsConcreteSide.inputDrawdata(Depth * GeneralInfo.x, Depth / (Math.Sqrt(2) + 1) * GeneralInfo.x, x, sy, ArrowPosition, sideDepth, cut, height)
+        GraphicsConcreteSide.inputDrawdata(Depth * MOD_3D_Project.GeneralInfo.x, Depth / (Math.Sqrt(2) + 1) * MOD_3D_Project.GeneralInfo.x, x, sy, ArrowPosition, sideDepth, cut, height)
         GraphicsConcreteSide.Draw()
     End Sub
 
@@ -229,7 +229,7 @@ Friend Class ReinforcedConcreteSection2
         x.WriteStartElement("rectangularSection")
         x.WriteAttributeString("ID", ID)
         x.WriteElementString("sType", SectionType)
-        x.WriteElementString("UnitSystem", Project3D.GeneralInfo.UnitSystem)
+        x.WriteElementString("UnitSystem", CountryLookup.Project3D.GeneralInfo.UnitSystem)
         x.WriteElementString("Name", Name)
         x.WriteElementString("D", Depth)
         x.WriteElementString("hc", CoverDepth)
@@ -378,19 +378,19 @@ Friend Class ReinforcedConcreteSection2
         DetailedSection = New SectionAnalysis.SectionState
         Dim phiS As Double
         phiS = CodeSettings.CodeSetting.Return_PHI_MAT(True, True)
-        Call SectionConcreteSection.SetFcFy(Project3D.Concrete, Project3D.RebarSteel)
+        Call SectionConcreteSection.SetFcFy(CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel)
         Call SectionConcreteSection.Pass_Fcd_Fyd(SlabDesign.MaterialCodes(i))
-        Call DetailedSection.SetFromConcreteSection(SectionConcreteSection, 0.1, True, True, True, 0, True, 3, Project3D.Concrete, Project3D.RebarSteel, Project3D.GeneralInfo, Project3D)
-        Call DetailedSection.GenerateEnvelope(Project3D.RebarSteel, Project3D.Concrete, SectionConcreteSection, SlabDesign.MaterialCodes(i), phiS, Project3D.GeneralInfo, True, True, 0.1)
+        Call DetailedSection.SetFromConcreteSection(SectionConcreteSection, 0.1, True, True, True, 0, True, 3, CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D)
+        Call DetailedSection.GenerateEnvelope(CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.Concrete, SectionConcreteSection, SlabDesign.MaterialCodes(i), phiS, CountryLookup.Project3D.GeneralInfo, True, True, 0.1)
 
         ConcreteSectionCopy = New SectionModule.ConcreteSection(0)
 
         Call SectionConcreteSection.Copy(ConcreteSectionCopy)
-        Call ConcreteSectionCopy.SetFcFy(Project3D.Concrete, Project3D.RebarSteel)
+        Call ConcreteSectionCopy.SetFcFy(CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel)
         Call ConcreteSectionCopy.Pass_Fcd_Fyd(SlabDesign.MaterialCodes(i))
         DetailedSectionYY = New SectionAnalysis.SectionState
-        Call DetailedSectionYY.SetFromConcreteSection(ConcreteSectionCopy, 0.01, True, True, True, 0, True, 3, Project3D.Concrete, Project3D.RebarSteel, Project3D.GeneralInfo, Project3D)
-        Call DetailedSectionYY.GenerateEnvelope(Project3D.RebarSteel, Project3D.Concrete, ConcreteSectionCopy, SlabDesign.MaterialCodes(i), phiS, Project3D.GeneralInfo, True, False, 0.01)
+        Call DetailedSectionYY.SetFromConcreteSection(ConcreteSectionCopy, 0.01, True, True, True, 0, True, 3, CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D)
+        Call DetailedSectionYY.GenerateEnvelope(CountryLookup.Project3D.RebarSteel, CountryLookup.Project3D.Concrete, ConcreteSectionCopy, SlabDesign.MaterialCodes(i), phiS, CountryLookup.Project3D.GeneralInfo, True, False, 0.01)
     End Sub
 
     Public Function GetChecks(ByVal design, ByVal frtX)
@@ -445,7 +445,7 @@ Friend Class ReinforcedConcreteSection2
         ElseIf a = 2 Then
             Return "Arboloy Steel Tube"
         ElseIf a = 3 Then
-            Return "Circular Tubolar Pile D= " & Depth & GeneralInfo.d
+            Return "Circular Tubolar Pile D= " & Depth & MOD_3D_Project.GeneralInfo.d
         End If
     End Function
 
@@ -462,7 +462,7 @@ Friend Class ReinforcedConcreteSection2
             coso(1, 0) = "Circular Concrete Section"
         End If
         coso(0, 1) = "Circular Tubolar Pile"
-        coso(0, 0) = "D= " & Depth & GeneralInfo.d
+        coso(0, 0) = "D= " & Depth & MOD_3D_Project.GeneralInfo.d
         coso(2, 1) = "Section Reinforcement"
         If hasUserDefinedReinforcement Then
             coso(2, 0) = Nlong & " rebars Ø " & nameLong
@@ -473,24 +473,24 @@ Friend Class ReinforcedConcreteSection2
     End Function
 
     Public Function getMass() As Object
-        Dim Res As Double = Math.PI * Depth ^ 2 / 4 * Concrete(ConcreteId).g
+        Dim Res As Double = Math.PI * Depth ^ 2 / 4 * CountryLookup.Concrete(ConcreteId).g
         If hasSteelBeams Then
             For i As Integer = 1 To PositionedBeams.Count
-                Res += Steel(0).g * PositionedBeams(i - 1).SteelSection.A
+                Res += CountryLookup.Steel(0).g * PositionedBeams(i - 1).SteelSection.A
             Next
         End If
-        Return Res / (Project3D.DesignSections(0).Water.g * Project3D.DesignSections(0).ProjectInfo.v)
+        Return Res / (MOD_3D_Project.Project3D.DesignSections(0).Water.g * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.v)
     End Function
 
     Public Sub GenerateSection(ByRef sectionId As Integer, ByRef materialId As Integer)
-        Dim unitFactor As Double = GeneralInfo.x ^ 2
-        Dim inertiafactor As Double = GeneralInfo.x ^ 4
-        Dim lengthFactor As Double = GeneralInfo.x
+        Dim unitFactor As Double = MOD_3D_Project.GeneralInfo.x ^ 2
+        Dim inertiafactor As Double = MOD_3D_Project.GeneralInfo.x ^ 4
+        Dim lengthFactor As Double = MOD_3D_Project.GeneralInfo.x
         Dim forceFactor As Double
-        If GeneralInfo.UnitSystem = 1 Then
-            forceFactor = 1 / (GeneralInfo.x ^ 2)
+        If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Then
+            forceFactor = 1 / (MOD_3D_Project.GeneralInfo.x ^ 2)
         Else
-            forceFactor = (GeneralInfo.s)
+            forceFactor = (MOD_3D_Project.GeneralInfo.s)
         End If
         Dim stressFactor As Double = forceFactor
         Dim Along As Single = Me.Along
@@ -499,21 +499,21 @@ Friend Class ReinforcedConcreteSection2
         'concrete material
         Dim conc As New HelixPile.concPopovic
         conc.id = materialId
-        conc.inputconcrete(Concrete(ConcreteId).Fc * stressFactor, 0.35, Concrete(ConcreteId).E * forceFactor)
+        conc.inputconcrete(CountryLookup.Concrete(ConcreteId).Fc * stressFactor, 0.35, CountryLookup.Concrete(ConcreteId).E * forceFactor)
         conc.printmaterial(conc.id)
         Dim uncon As New HelixPile.concPopovic
         uncon.id = materialId + 1
-        uncon.inputconcrete(Concrete(ConcreteId).Fc * stressFactor, 0.35, Concrete(ConcreteId).E * forceFactor)
+        uncon.inputconcrete(CountryLookup.Concrete(ConcreteId).Fc * stressFactor, 0.35, CountryLookup.Concrete(ConcreteId).E * forceFactor)
         uncon.printmaterial(uncon.id)
         Dim steelMat As New HelixPile.steel01
         steelMat.id = materialId + 2
-        steelMat.inputsteel(RebarSteel(SteelRebarId).Fc * stressFactor, RebarSteel(SteelRebarId).E * forceFactor)
+        steelMat.inputsteel(CountryLookup.RebarSteel(SteelRebarId).Fc * stressFactor, CountryLookup.RebarSteel(SteelRebarId).E * forceFactor)
         steelMat.printmaterial(steelMat.id)
         Dim sect As New HelixPile.concreteCirc
         sect.inputConcreteCircular(conc.id, uncon.id, steelMat.id,
                                    Me.Depth * lengthFactor, Me.CoverDepth * lengthFactor, Nlong,
                                    Along * unitFactor,
-                                   Concrete(ConcreteId).E * forceFactor)
+                                   CountryLookup.Concrete(ConcreteId).E * forceFactor)
         If Me.hasSteelBeams Then
             For i As Integer = 1 To Me.PositionedBeams.Count
                 Dim B As SteelBeamXml.SteelBeamSection = Me.PositionedBeams(i - 1).SteelSection
@@ -531,7 +531,7 @@ Friend Class ReinforcedConcreteSection2
             Next
         End If
         Dim EI As Double
-        EI += Concrete(ConcreteId).E * forceFactor / (2 * (1 + 0.35)) * (Math.PI * Me.Depth ^ 4 / 32)
+        EI += CountryLookup.Concrete(ConcreteId).E * forceFactor / (2 * (1 + 0.35)) * (Math.PI * Me.Depth ^ 4 / 32)
         sect.PrintSection(sectionId, EI)
         OpenseesSectionid = sectionId
         sectionId += 1
@@ -558,7 +558,7 @@ Friend Class ReinforcedConcreteSection2
     Public Function SectionVertices(ByVal x, ByVal y, ByVal z, ByVal startRotationx, ByVal startRotationy, ByVal startRotationz)
         Dim subvert As Integer = 8
         Dim vert((subvert + 1) * 3 - 1) As Single
-        Dim diamsub As Double = Me.Depth * GeneralInfo.x
+        Dim diamsub As Double = Me.Depth * MOD_3D_Project.GeneralInfo.x
         For j As Integer = 1 To subvert
             vert(3 * (j - 1)) = x + diamsub / 2 * Math.Cos(j / subvert * 2 * Math.PI)
             vert(3 * (j - 1) + 1) = y + diamsub / 2 * Math.Sin(j / subvert * 2 * Math.PI)
@@ -630,7 +630,7 @@ Friend Class ReinforcedConcreteSection2
     Public Function SectionWireVertices(ByVal x, ByVal y, ByVal z, ByVal startRotationx, ByVal startRotationy, ByVal startRotationz, ByVal ang)
         Dim subvert As Integer = 8
         Dim vert((subvert + 1) * 3 - 1) As Single
-        Dim diamsub As Double = Me.Depth * GeneralInfo.x + (ang / 2)
+        Dim diamsub As Double = Me.Depth * MOD_3D_Project.GeneralInfo.x + (ang / 2)
         For j As Integer = 1 To subvert
             vert(3 * (j - 1)) = x + diamsub / 2 * Math.Cos(j / subvert * 2 * Math.PI)
             vert(3 * (j - 1) + 1) = y + diamsub / 2 * Math.Sin(j / subvert * 2 * Math.PI)

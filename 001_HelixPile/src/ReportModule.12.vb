@@ -241,7 +241,7 @@ Partial Module ReportModule
 
             If aSection.GeneralType = 0 AndAlso aSection.MyFins.Count > BinaryResources.GetInt(1) Then
 
-                Dim FiniTable(,) As String = PileFinArrangement.GenerateTable(aSection.MyFins, CountryLookup.Project3D.GeneralInfo)
+                Dim FiniTable(,) As String = PileFinModule.PileFinArrangement.GenerateTable(aSection.MyFins, CountryLookup.Project3D.GeneralInfo)
                 If FiniTable IsNot Nothing Then
                     Dim iTableAlign As Integer()
                     ReDim iTableAlign(FiniTable.GetUpperBound(BinaryResources.GetInt(1)))
@@ -251,12 +251,12 @@ Partial Module ReportModule
 
                     aReporter.addTable(BinaryResources.GetInt(1), iTableAlign, FiniTable, CType(BinaryResources.GetInt(26), DevExpress.XtraPrinting.BorderSide), UnitConversions.LabelFont, BinaryResources.GetInt(0), BinaryResources.GetInt(0) <> 0)
 
-                    Dim aTB As List(Of PileFinConfiguration) = PileFinArrangement.GenerateListOfUsedConfigs(aSection.MyFins)
+                    Dim aTB As List(Of PileFinModule.PileFinConfiguration) = PileFinModule.PileFinArrangement.GenerateListOfUsedConfigs(aSection.MyFins)
 
                     If aTB IsNot Nothing AndAlso aTB.Count > BinaryResources.GetInt(1) Then
 
 
-                        For Each aD As PileFinConfiguration In aTB
+                        For Each aD As PileFinModule.PileFinConfiguration In aTB
                             aReporter.addSubreport(BinaryResources.GetInt(1), GenerateFinConfgig(aD, CountryLookup.Project3D.GeneralInfo))
                         Next
 

@@ -37,8 +37,8 @@ Partial Module ReportModule
             If Title <> "" Then
                 CORR3.GraphTitle = Title
             End If
-            CORR3.XAxisTitle = "반경[" & GeneralInfo.Packaging & ",-]"
-            CORR3.YAxisTitle = "전단[" & GeneralInfo.Material & ",-]"
+            CORR3.XAxisTitle = "반경[" & CountryLookup.GeneralInfo.Packaging & ",-]"
+            CORR3.YAxisTitle = "전단[" & CountryLookup.GeneralInfo.Material & ",-]"
 
             Dim CC23 As New correlationControl.GraphCurve("CURVE", Color.Black, Env.Strains, Env.Capacities)
             CORR3.addCurve(CC23)
@@ -82,20 +82,20 @@ Partial Module ReportModule
                 cell0(15, 0) = "헬릭스개수"
 
                 cell0(0, 1) = "재질"
-                cell0(1, 1) = "Fy[" & GeneralInfo.Solvent & "]"
-                cell0(2, 1) = "Fu[" & GeneralInfo.Solvent & "]"
-                cell0(3, 1) = "D[" & GeneralInfo.Finish & "]"
-                cell0(4, 1) = "t[" & GeneralInfo.Finish & "]"
-                cell0(5, 1) = "A[" & GeneralInfo.Texture & "]"
-                cell0(6, 1) = "I[" & GeneralInfo.Primer & "]"
-                cell0(7, 1) = "S[" & GeneralInfo.Pattern & "]"
-                cell0(8, 1) = "Z[" & GeneralInfo.Pattern & "]"
-                cell0(9, 1) = "J[" & GeneralInfo.Primer & "]"
-                cell0(10, 1) = "r[" & GeneralInfo.Finish & "]"
-                cell0(11, 1) = "Ty[" & GeneralInfo.Packaging & "]"
-                cell0(12, 1) = "Tp[" & GeneralInfo.Packaging & "]"
-                cell0(13, 1) = "Qs[" & GeneralInfo.Material & "]"
-                cell0(14, 1) = "Qp[" & GeneralInfo.Material & "]"
+                cell0(1, 1) = "Fy[" & CountryLookup.GeneralInfo.Solvent & "]"
+                cell0(2, 1) = "Fu[" & CountryLookup.GeneralInfo.Solvent & "]"
+                cell0(3, 1) = "D[" & CountryLookup.GeneralInfo.Finish & "]"
+                cell0(4, 1) = "t[" & CountryLookup.GeneralInfo.Finish & "]"
+                cell0(5, 1) = "A[" & CountryLookup.GeneralInfo.Texture & "]"
+                cell0(6, 1) = "I[" & CountryLookup.GeneralInfo.Primer & "]"
+                cell0(7, 1) = "S[" & CountryLookup.GeneralInfo.Pattern & "]"
+                cell0(8, 1) = "Z[" & CountryLookup.GeneralInfo.Pattern & "]"
+                cell0(9, 1) = "J[" & CountryLookup.GeneralInfo.Primer & "]"
+                cell0(10, 1) = "r[" & CountryLookup.GeneralInfo.Finish & "]"
+                cell0(11, 1) = "Ty[" & CountryLookup.GeneralInfo.Packaging & "]"
+                cell0(12, 1) = "Tp[" & CountryLookup.GeneralInfo.Packaging & "]"
+                cell0(13, 1) = "Qs[" & CountryLookup.GeneralInfo.Material & "]"
+                cell0(14, 1) = "Qp[" & CountryLookup.GeneralInfo.Material & "]"
                 cell0(15, 1) = "Nhelix"
                 For i = 0 To psize
                     cell0(0, i + 2) = _fin.Name
@@ -142,10 +142,10 @@ Partial Module ReportModule
                     cell1(3, 0) = "앞면적"
                     cell1(4, 0) = "총설치비"
                     cell1(0, 1) = "개수"
-                    cell1(1, 1) = "D[" & GeneralInfo.Finish & "]"
-                    cell1(2, 1) = "S[" & GeneralInfo.Panel & "]"
-                    cell1(3, 1) = "Ahelix[" & GeneralInfo.Panel & "c" & "]"
-                    cell1(4, 1) = "Qs[" & GeneralInfo.Material & "]"
+                    cell1(1, 1) = "D[" & CountryLookup.GeneralInfo.Finish & "]"
+                    cell1(2, 1) = "S[" & CountryLookup.GeneralInfo.Panel & "]"
+                    cell1(3, 1) = "Ahelix[" & CountryLookup.GeneralInfo.Panel & "c" & "]"
+                    cell1(4, 1) = "Qs[" & CountryLookup.GeneralInfo.Material & "]"
                     For j = 0 To hts
                         cell1(0, j + 2) = j + 1
                         cell1(1, j + 2) = Math.Round(_fin.Helices(j).Dh, 2).ToString
@@ -157,8 +157,8 @@ Partial Module ReportModule
                     _doc.addLine(0, "자유장 설명", BodyFont)
                     _doc.addLine(0, "프로젝트명:" & _fin.Manufacturer, BodyFont)
                     _doc.addLines(0, "설명:", BodyFont)
-                    _doc.addLines(0, "En. Tensile strength[Ty]:" & Math.Round(_fin.YieldTorque, 3) & "[" & GeneralInfo.Packaging, BodyFont)
-                    _doc.addLines(0, "Nhelix design strength[Qult]:" & Math.Round(_fin.TipStiffness, 3) & "[" & GeneralInfo.Material, BodyFont)
+                    _doc.addLines(0, "En. Tensile strength[Ty]:" & Math.Round(_fin.YieldTorque, 3) & "[" & CountryLookup.GeneralInfo.Packaging, BodyFont)
+                    _doc.addLines(0, "Nhelix design strength[Qult]:" & Math.Round(_fin.TipStiffness, 3) & "[" & CountryLookup.GeneralInfo.Material, BodyFont)
 
                 Next
                 If _fin.HasExternalRC Then
@@ -174,15 +174,15 @@ Partial Module ReportModule
 
                 If _fin.HasFins Then
 
-                    _doc.addText(0, "핀 설치간격:" & Math.Round(_fin.CoatingModel.Offset, 3) & Project3D.GeneralInfo.Panel, BodyFont)
+                    _doc.addText(0, "핀 설치간격:" & Math.Round(_fin.CoatingModel.Offset, 3) & CountryLookup.Project3D.GeneralInfo.Panel, BodyFont)
                     _doc.addText(0, "핀 설치각도:" & Math.Round(_fin.CoatingModel.THETA_DEG, 3) & "[도]", BodyFont)
 
-                    Dim fin_conf_index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, _fin.CoatingModel.ConfigTag)
+                    Dim fin_conf_index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, _fin.CoatingModel.ConfigTag)
                     If fin_conf_index >= 0 Then
-                        Dim fin_cofg As PileFinModule.PileFinConfiguration = Project3D.PileFinConfigs(fin_conf_index)
+                        Dim fin_cofg As PileFinModule.PileFinConfiguration = CountryLookup.Project3D.PileFinConfigs(fin_conf_index)
 
 
-                        _doc.addSubreport(0, GenerateFinConfgig(fin_cofg, Project3D.GeneralInfo))
+                        _doc.addSubreport(0, GenerateFinConfgig(fin_cofg, CountryLookup.Project3D.GeneralInfo))
 
                     Else
                         _doc.addText(0, "[해당하는 핀제원이 없습니다.]", BodyFont)

@@ -24,7 +24,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
                 Dim outTable_z As String(,)
                 Dim w As Integer()
 
-                Dim sect As DesignSection = DesignSections(sectionIndex)
+                Dim sect As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(sectionIndex)
                 Dim numOfStages As Integer = sect.Stages.Count - 1 'Stage 0 is the in situ stage.
                 Dim ProjName As String = SummaryTableBuilder.ProjectFilePath
                 If ProjName.Length > 50 Then ProjName = SummaryTableBuilder.ProjectFilePath.Substring(1, 16) & " ... " &
@@ -94,7 +94,7 @@ ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraRepor
                         CodeTables.IsPileVisible = False
                         EncGofSelectedStage = sect.Anchors3(1).Results.SelectedStageIndex
                         UnitConversions.ShowSplashOnStart = False
-                        UpdateExcavationStages(sect, g, width_cm, height_cm, sect.Stages(EncGofSelectedStage),
+                        SummaryTableBuilder.UpdateExcavationStages(sect, g, width_cm, height_cm, sect.Stages(EncGofSelectedStage),
                                               sect.ProjectInfo, sect.GroundProfile, EncGofSelectedStage, 54, 45,
                                               UnitConversions.ShowSplashOnStart, True, True,
                                               UnitConversions.MemberFlags, sectionIndex, True, True, 8.0, 8.0)

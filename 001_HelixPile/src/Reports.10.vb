@@ -60,20 +60,20 @@ Partial Module Reports
                 tbl(15, 0) = "Number"
 
                 tbl(0, 1) = "Name"
-                tbl(1, 1) = "(" & GeneralInfo.UnitFy & ")"
-                tbl(2, 1) = "(" & GeneralInfo.UnitFy & ")"
-                tbl(3, 1) = "(" & GeneralInfo.UnitD & ")"
-                tbl(4, 1) = "(" & GeneralInfo.UnitD & ")"
-                tbl(5, 1) = "(" & GeneralInfo.UnitA & ")"
-                tbl(6, 1) = "(" & GeneralInfo.UnitI & ")"
-                tbl(7, 1) = "(" & GeneralInfo.UnitSxx & ")"
-                tbl(8, 1) = "(" & GeneralInfo.UnitSxx & ")"
-                tbl(9, 1) = "(" & GeneralInfo.UnitI & ")"
-                tbl(10, 1) = "(" & GeneralInfo.UnitD & ")"
-                tbl(11, 1) = "(" & GeneralInfo.UnitM & ")"
-                tbl(12, 1) = "(" & GeneralInfo.UnitM & ")"
-                tbl(13, 1) = "(" & GeneralInfo.UnitF & ")"
-                tbl(14, 1) = "(" & GeneralInfo.UnitF & ")"
+                tbl(1, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitFy & ")"
+                tbl(2, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitFy & ")"
+                tbl(3, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitD & ")"
+                tbl(4, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitD & ")"
+                tbl(5, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitA & ")"
+                tbl(6, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitI & ")"
+                tbl(7, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitSxx & ")"
+                tbl(8, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitSxx & ")"
+                tbl(9, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitI & ")"
+                tbl(10, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitD & ")"
+                tbl(11, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitM & ")"
+                tbl(12, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitM & ")"
+                tbl(13, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitF & ")"
+                tbl(14, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitF & ")"
                 tbl(15, 1) = "Helix"
 
                 ' Values are rounded only for print: two decimals, except one for Zxx, J, Qy, Qult
@@ -145,10 +145,10 @@ Partial Module Reports
                     tbl(4, 0) = "Qhel"
 
                     tbl(0, 1) = "Number"
-                    tbl(1, 1) = "(" & GeneralInfo.UnitD & ")"
-                    tbl(2, 1) = "(" & GeneralInfo.UnitL & ")"
-                    tbl(3, 1) = "(" & GeneralInfo.UnitL & "2)"
-                    tbl(4, 1) = "(" & GeneralInfo.UnitF & ")"
+                    tbl(1, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitD & ")"
+                    tbl(2, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitL & ")"
+                    tbl(3, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitL & "2)"
+                    tbl(4, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitF & ")"
 
 
                     For k = 0 To MyPlateUpper
@@ -170,8 +170,8 @@ Partial Module Reports
                     My_XtraReportBuilder.addLines(0, "Torque rating method parameters for helical anchor.", SECTION_TEXT_FONT)
                     ' The torque rating is printed here to 3 decimals, while the table above shows
                     ' it to 2.
-                    My_XtraReportBuilder.addLines(0, "Torque rating (by Manufacturer) Tel= " & Math.Round(H.Ty, 3) & " " & GeneralInfo.UnitM, SECTION_TEXT_FONT)
-                    My_XtraReportBuilder.addLines(0, "Torque installation factor kT = " & Math.Round(H.kT, 3) & "/" & GeneralInfo.UnitF, SECTION_TEXT_FONT)
+                    My_XtraReportBuilder.addLines(0, "Torque rating (by Manufacturer) Tel= " & Math.Round(H.Ty, 3) & " " & MOD_3D_Project.GeneralInfo.UnitM, SECTION_TEXT_FONT)
+                    My_XtraReportBuilder.addLines(0, "Torque installation factor kT = " & Math.Round(H.kT, 3) & "/" & MOD_3D_Project.GeneralInfo.UnitF, SECTION_TEXT_FONT)
                 Next 'S
 
 
@@ -200,16 +200,16 @@ Partial Module Reports
                 My_XtraReportBuilder.addLines(0, ReportContent.getBlock("Helical", "legend"), SECTION_TEXT_FONT)
 
                 If H.HasFins Then
-                    Dim MyFinArangementList As New List(Of PileFinArrangement) From {}
-                    My_XtraReportBuilder.addText(0, "Fins start at depth = " & Math.Round(H.MyFin.LSTART, 3) & Project3D.GeneralInfo.UnitL, SECTION_TEXT_FONT)
+                    Dim MyFinArangementList As New List(Of MOD_PileFins.PileFinArrangement) From {}
+                    My_XtraReportBuilder.addText(0, "Fins start at depth = " & Math.Round(H.MyFin.LSTART, 3) & MOD_3D_Project.Project3D.GeneralInfo.UnitL, SECTION_TEXT_FONT)
                     My_XtraReportBuilder.addText(0, "Start orientation from x = " & Math.Round(H.MyFin.THETA_DEG, 3) & " deg", SECTION_TEXT_FONT)
 
                     ' A negative index is treated as not found. The report then prints a note
                     ' instead of failing.
-                    Dim Indx As Integer = PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                    Dim Indx As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
                     If (Indx >= 0) Then
-                        Dim MyFinConf As PileFinConfiguration = Project3D.PileFinConfigs(Indx)
-                        My_XtraReportBuilder.addSubreport(0, GenerateFinConfgig(MyFinConf, Project3D.GeneralInfo))
+                        Dim MyFinConf As MOD_PileFins.PileFinConfiguration = MOD_3D_Project.Project3D.PileFinConfigs(Indx)
+                        My_XtraReportBuilder.addSubreport(0, GenerateFinConfgig(MyFinConf, MOD_3D_Project.Project3D.GeneralInfo))
 
                     Else
                         My_XtraReportBuilder.addText(0, "Fin configuration not found", SECTION_TEXT_FONT)
@@ -267,7 +267,7 @@ Partial Module Reports
                 '--------------------------------
                 ' 2.0 draw section
                 '--------------------------------
-                MyDS.SetFromConcreteSection(C, 0.0R, True, False, True, 0, C.IsBeam, 1, Concrete, RebarSteel, Project3D.GeneralInfo)
+                MyDS.SetFromConcreteSection(C, 0.0R, True, False, True, 0, C.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
                 With My_XtraReportBuilder
 
 
@@ -291,10 +291,10 @@ Partial Module Reports
                     ' For section type 9 the concrete and reinforcement strengths are not printed.
                     If (C.Type <> 9) Then
                         ' Decimals follow GeneralInfo.RoundF, not a fixed count.
-                        SECTION_TEXT = "Concrete strength f'c= " & Math.Round(C.Fc, Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitFy
+                        SECTION_TEXT = "Concrete strength f'c= " & Math.Round(C.Fc, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitFy
                         .addLine(0, SECTION_TEXT, SECTION_TEXT_FONT)
 
-                        SECTION_TEXT = "Reinforcement strength f'yr= " & Math.Round(C.Fy, Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitFy
+                        SECTION_TEXT = "Reinforcement strength f'yr= " & Math.Round(C.Fy, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitFy
                         .addLine(0, SECTION_TEXT, SECTION_TEXT_FONT)
                     End If
 
@@ -341,7 +341,7 @@ Partial Module Reports
                                 Dim WRwidths() As Integer
                                 ' WRstr and WRwidths are declared empty and used as filled by this
                                 ' call.
-                                GenerateSteelBeamTable(WRstr, WRwidths, MyBM, MyInt, Project3D.GeneralInfo)
+                                GenerateSteelBeamTable(WRstr, WRwidths, MyBM, MyInt, MOD_3D_Project.Project3D.GeneralInfo)
 
                                 .addTable(0, "Steel section data", WRwidths, WRstr, DevExpress.XtraPrinting.BorderSide.All, TABLE_FONT, 2, True)
                             End If
@@ -390,7 +390,7 @@ Partial Module Reports
             Dim My_XtraReportBuilder As New XtraReportBuilder
             Try
                 'CALCULATION STAGES
-                Dim mydesignSection As DesignSection = DesignSections(dsIndex)
+                Dim mydesignSection As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
                 ' Nstages is the upper bound, not the count, so 0 To Nstages covers every stage.
                 Dim Nstages As Integer = mydesignSection.Stages.GetUpperBound(0)
                 Dim fname As String = MyProjectFilename
@@ -441,7 +441,7 @@ Partial Module Reports
                         Dim Show_InfoOnSide_Old As Boolean = Show_InfoOnSide
                         Dim Show_InfoOnSideInPrint_Old As Boolean = Show_InfoOnSideInPrint
                         Dim Show_WallRatiosAsDiagrams_Old As Boolean = Show_WallRatiosAsDiagrams
-                        Dim ShowAxes_Old As Boolean = ShowAxes
+                        Dim ShowAxes_Old As Boolean = ModMain.ShowAxes
                         Dim ShowGrid_Old As Boolean = ShowGrid
                         Dim Show_ResultControling_Old As Boolean = Show_ResultControling
                         Dim Show_ResultCylinder_Old As Boolean = Show_ResultCylinder
@@ -465,7 +465,7 @@ Partial Module Reports
                         Show_InfoOnSide = False
                         Show_InfoOnSideInPrint = False
                         Show_WallRatiosAsDiagrams = False
-                        ShowAxes = False
+                        ModMain.ShowAxes = False
                         ShowGrid = False
 
 
@@ -473,7 +473,7 @@ Partial Module Reports
                         Const XRight = 775
                         ' Show_InfoOnSide has just been set to False, so the sketch is always
                         ' drawn without the side info.
-                        UpdateExcavationStages(mydesignSection, gTmp, xLeft, XRight, mydesignSection.Stages(Si), mydesignSection.MyInfo, mydesignSection.GlobalXY, Si,
+                        MOD_DesignSection.UpdateExcavationStages(mydesignSection, gTmp, xLeft, XRight, mydesignSection.Stages(Si), mydesignSection.MyInfo, mydesignSection.GlobalXY, Si,
                                            XoGen - 30, ZoGen - 50, Show_InfoOnSide, False, True, DrawMyResults, dsIndex, False, False, 0, 0)
                         Show_XY = Show_XY_Old
                         Show_MinMax = Show_MinMax_Old
@@ -492,14 +492,14 @@ Partial Module Reports
                         Show_InfoOnSide = Show_InfoOnSide_Old
                         Show_InfoOnSideInPrint = Show_InfoOnSideInPrint_Old
                         Show_WallRatiosAsDiagrams = Show_WallRatiosAsDiagrams_Old
-                        ShowAxes = ShowAxes_Old
+                        ModMain.ShowAxes = ShowAxes_Old
                         ShowGrid = ShowGrid_Old
 
                         ' The info box carries the shortened file name and today's date along with
                         ' engineer and company.
                         If useInfoRectInSketches Then
-                            Dim infoDesc = "DS: " & dsIndex & ", " & DesignSections(dsIndex).Stages(Si).Name
-                            My_XtraReportBuilder.addImage(0, Utils.insertInfoRectangle(bmpTmp, infoDesc, Project3D.GeneralInfo.Engineer, Project3D.GeneralInfo.Company, Utils.infoRectOwner, Utils.infoRectVersion,
+                            Dim infoDesc = "DS: " & dsIndex & ", " & CountryLookup.DesignSections(dsIndex).Stages(Si).Name
+                            My_XtraReportBuilder.addImage(0, Utils.insertInfoRectangle(bmpTmp, infoDesc, MOD_3D_Project.Project3D.GeneralInfo.Engineer, MOD_3D_Project.Project3D.GeneralInfo.Company, Utils.infoRectOwner, Utils.infoRectVersion,
                                                                        fname, DateTime.Now.ToShortDateString, ReportContent.getImage("StageSketch", "logo")))
                         Else
                             My_XtraReportBuilder.addImage(0, bmpTmp)

@@ -20,7 +20,7 @@ Partial Module Reports
             Dim tmpRep As XtraReportBuilder = New XtraReportBuilder()
 
             Try
-                Dim thisDs As DesignSection = DesignSections(dsIndex)
+                Dim thisDs As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
                 Dim maxStage As Integer = thisDs.Stages.GetUpperBound(0)
                 Dim myFilename As String = MyProjectFilename
                 ' Long project paths are shortened to the first 5 characters, "..", and the last
@@ -34,7 +34,7 @@ Partial Module Reports
                 ' The page break comes before the title so each design section starts on a fresh
                 ' page.
                 tmpRep.addPageBreak()
-                Dim MyString As String = "Design section " & DesignSections(dsIndex).Name & ", failure mode results"
+                Dim MyString As String = "Design section " & CountryLookup.DesignSections(dsIndex).Name & ", failure mode results"
                 Dim ssLab As XRLabel = tmpRep.addLine(SECTION_TITLE_LEFT, 600, MyString, SECTION_TITLE_FONT)
                 ssLab.Borders = BorderSide.Bottom
                 ssLab.BorderWidth = 2
@@ -259,7 +259,7 @@ Partial Module Reports
                 ' A separate y-axis subreport is added only when DeepFNDanalysisMode > 0. In
                 ' shallow mode the y-axis results are instead appended inside the x-axis report.
                 ' The total type (2) is never requested here.
-                If DesignSections(dsIndex).DeepFNDanalysisMode > 0 Then
+                If CountryLookup.DesignSections(dsIndex).DeepFNDanalysisMode > 0 Then
                     tmpRep.addSubreport(0, stageSketchesLateralAnalysisResults(dsIndex, iH, 1))
                 End If
 
@@ -280,7 +280,7 @@ Partial Module Reports
             Dim tmpRep As XtraReportBuilder = New XtraReportBuilder()
 
             Try
-                Dim thisDs As DesignSection = DesignSections(dsIndex)
+                Dim thisDs As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
                 Dim maxStage As Integer = thisDs.Stages.GetUpperBound(0)
                 Dim myFilename As String = MyProjectFilename
                 If myFilename.Length > 60 Then
@@ -291,7 +291,7 @@ Partial Module Reports
                 Dim doLabel As DevExpress.XtraReports.UI.XRLabel = New DevExpress.XtraReports.UI.XRLabel()
 
                 tmpRep.addPageBreak()
-                myStr = "Design section " & DesignSections(dsIndex).Name & ", lateral analysis results"
+                myStr = "Design section " & CountryLookup.DesignSections(dsIndex).Name & ", lateral analysis results"
                 Select Case ShowAxisType
                     Case 0
                         myStr = myStr & " x axis"

@@ -213,7 +213,7 @@ Partial Module Reports
         Public Shared Function supportProperties(ByVal dsIndex As Integer) As XtraReport
 
             Try
-                Dim DS As DesignSection = MOD_3D_Project.DesignSections(dsIndex)
+                Dim DS As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
                 Dim supports = MOD_3D_Project.DesignSections(dsIndex).Supports
 
                 ' Without a support list no section is built. An empty list still gives the title,
@@ -238,7 +238,7 @@ Partial Module Reports
                             ' table in the same order as PileType.PilasteType.
                             .addLine(0, lstr(363) & i & ": " & lstr(364) & lstr(365 + supports(i).MyPile.Type), SECTION_TEXT_FONT)
 
-                            .addLine(0, "X = " & supports(i).MyPile.X & " " & GeneralInfo.UnitL & ", " & "Z = " & supports(i).MyPile.Z & " " & GeneralInfo.UnitL & ", " & "S = " & supports(i).MyPile.S & " " & GeneralInfo.UnitL, SECTION_TEXT_FONT)
+                            .addLine(0, "X = " & supports(i).MyPile.X & " " & MOD_3D_Project.GeneralInfo.UnitL & ", " & "Z = " & supports(i).MyPile.Z & " " & MOD_3D_Project.GeneralInfo.UnitL & ", " & "S = " & supports(i).MyPile.S & " " & MOD_3D_Project.GeneralInfo.UnitL, SECTION_TEXT_FONT)
 
 
                             If supports(i).MyPile.Type = PileType.PilasteType.InsituPile Then
@@ -246,8 +246,8 @@ Partial Module Reports
 
                                 ' Math.Round with a digit count rounds halves to even by default,
                                 ' and 3 decimals are kept throughout these tables.
-                                lineString = "Lfree = " & Math.Round(supports(i).MyPile.Lfree, 3) & " " & GeneralInfo.UnitL & ", " &
-                                "Lfix = " & Math.Round(supports(i).MyPile.Lfix, 3) & " " & GeneralInfo.UnitL
+                                lineString = "Lfree = " & Math.Round(supports(i).MyPile.Lfree, 3) & " " & MOD_3D_Project.GeneralInfo.UnitL & ", " &
+                                "Lfix = " & Math.Round(supports(i).MyPile.Lfix, 3) & " " & MOD_3D_Project.GeneralInfo.UnitL
 
                                 ' Rfix is printed only when stage 0 uses springs. Later stages are
                                 ' not consulted.
@@ -256,7 +256,7 @@ Partial Module Reports
 
                             ElseIf supports(i).MyPile.Type = PileType.PilasteType.SimpleSupport Or supports(i).MyPile.Type = PileType.PilasteType.FixedEnd Or supports(i).MyPile.Type = PileType.PilasteType.FreeEnd Then
 
-                                .addLine(0, "L = " & Math.Round(supports(i).MyPile.Lfree, 3) & " " & GeneralInfo.UnitL, SECTION_TEXT_FONT)
+                                .addLine(0, "L = " & Math.Round(supports(i).MyPile.Lfree, 3) & " " & MOD_3D_Project.GeneralInfo.UnitL, SECTION_TEXT_FONT)
                             End If
 
                             Dim PropName = "Properties"
@@ -291,8 +291,8 @@ Partial Module Reports
 
                             myString(0, 1) = " "
                             myString(1, 1) = sALL & "/" & sNone
-                            myString(2, 1) = "(" & GeneralInfo.UnitF & ")"
-                            myString(3, 1) = "(" & GeneralInfo.UnitS & ")"
+                            myString(2, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitF & ")"
+                            myString(3, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitS & ")"
                             myString(4, 1) = "+expansion"
                             myString(5, 1) = "Yes/No"
 
@@ -362,7 +362,7 @@ Partial Module Reports
                 myString(0, 0) = "Stage No"
                 myString(1, 0) = "R"
                 myString(0, 1) = ""
-                myString(1, 1) = "(" & GeneralInfo.UnitF & ")"
+                myString(1, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitF & ")"
 
                 For j = 0 To sp.MyRes.Fx.GetUpperBound(0)
 
@@ -385,7 +385,7 @@ Partial Module Reports
 
             Try
 
-                Dim DS As DesignSection = MOD_3D_Project.DesignSections(dsIndex)
+                Dim DS As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
                 Dim Supports = MOD_3D_Project.DesignSections(dsIndex).Supports
 
                 If Not Supports Is Nothing Then
@@ -479,7 +479,7 @@ Partial Module Reports
             Dim myRep As New XtraReportBuilder
 
             Try
-                Dim DS As DesignSection = MOD_3D_Project.DesignSections(dsIndex)
+                Dim DS As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
                 Dim Supports = MOD_3D_Project.DesignSections(dsIndex).Supports
 
                 If Not Supports Is Nothing Then

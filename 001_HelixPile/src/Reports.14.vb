@@ -38,7 +38,7 @@ Partial Module Reports
                 ' The stage column has no unit, so its unit cell stays blank.
                 table(0, 1) = ""
 
-                table(1, 1) = "(" & GeneralInfo.UnitF & ")"
+                table(1, 1) = "(" & MOD_3D_Project.GeneralInfo.UnitF & ")"
                 table(2, 1) = table(1, 1)
                 table(3, 1) = table(1, 1)
                 table(4, 1) = table(1, 1)
@@ -82,8 +82,8 @@ Partial Module Reports
 
             Try
 
-                Dim ds = DesignSections(dsIndex)
-                Dim Piles As List(Of Pile) = DesignSections(dsIndex).Supports
+                Dim ds = MOD_3D_Project.DesignSections(dsIndex)
+                Dim Piles As List(Of Pile) = MOD_3D_Project.DesignSections(dsIndex).Supports
 
                 If IsNothing(Piles) Then Return Nothing
 
@@ -194,17 +194,17 @@ Partial Module Reports
 
                 ' Load test data is added only when records exist and the stage's index lies
                 ' between 0 and the upper bound. A negative index means no test is linked.
-                If Not IsNothing(LoadTestRecords) Then
+                If Not IsNothing(CountryLookup.LoadTestRecords) Then
                     If DS.Stages(MyN).LoadTestIndex >= 0 Then
                         Dim id = DS.Stages(MyN).LoadTestIndex
-                        If id <= LoadTestRecords.GetUpperBound(0) Then
-                            rb.addText(0, "Load test data: " & LoadTestRecords(id).Name, SECTION_TEXT_FONT)
-                            rb.addText(0, "Test performed: " & LoadTestRecords(id).MyDate.Date.ToString, SECTION_TEXT_FONT)
-                            rb.addText(0, "Company: " & LoadTestRecords(id).MyCompany, SECTION_TEXT_FONT)
-                            rb.addText(0, "Operator: " & LoadTestRecords(id).MyOperator, SECTION_TEXT_FONT)
+                        If id <= CountryLookup.LoadTestRecords.GetUpperBound(0) Then
+                            rb.addText(0, "Load test data: " & CountryLookup.LoadTestRecords(id).Name, SECTION_TEXT_FONT)
+                            rb.addText(0, "Test performed: " & CountryLookup.LoadTestRecords(id).MyDate.Date.ToString, SECTION_TEXT_FONT)
+                            rb.addText(0, "Company: " & CountryLookup.LoadTestRecords(id).MyCompany, SECTION_TEXT_FONT)
+                            rb.addText(0, "Operator: " & CountryLookup.LoadTestRecords(id).MyOperator, SECTION_TEXT_FONT)
                             ' The same table variable is reused for the test data, so the widths
                             ' are resized to its column count.
-                            LoadTestRecords(id).GenerateTable(table)
+                            CountryLookup.LoadTestRecords(id).GenerateTable(table)
                             ReDim wdt(table.GetUpperBound(0))
                             For ii = 0 To table.GetUpperBound(0)
                                 wdt(ii) = 120
@@ -389,7 +389,7 @@ Partial Module Reports
             Try
                 Dim rb = New XtraReportBuilder
 
-                Dim Ds As DesignSection = DesignSections(dsIndex)
+                Dim Ds As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
 
                 Dim filename = MyProjectFilename
                 ' Long names keep the first 5 and the last 60 characters joined by "..", so a
@@ -444,9 +444,9 @@ Partial Module Reports
 
                         g.Clear(Drawing.Color.White)
 
-                        PrintStageSketch(printEventArgs, ii, Ds.Stages(ii), Ds.ProjectInfo, Ds.GlobalXY, 10, 50, 560, 275, Show_Envelopes, True, Ds, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, DrawMyResults, dsIndex, False)
+                        MOD_DesignSection.PrintStageSketch(printEventArgs, ii, Ds.Stages(ii), Ds.ProjectInfo, Ds.GlobalXY, 10, 50, 560, 275, Show_Envelopes, True, Ds, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, DrawMyResults, dsIndex, False)
                         If useInfoRectInSketches Then
-                            rb.addImage(0, Utils.insertInfoRectangle(aBmp, "DS: " & dsIndex & ", Stage: " & ii, Project3D.GeneralInfo.Engineer, Project3D.GeneralInfo.Company, Utils.infoRectOwner(), Utils.infoRectVersion(), filename, Date.Now.ToShortDateString()))
+                            rb.addImage(0, Utils.insertInfoRectangle(aBmp, "DS: " & dsIndex & ", Stage: " & ii, CountryLookup.Project3D.GeneralInfo.Engineer, CountryLookup.Project3D.GeneralInfo.Company, Utils.infoRectOwner(), Utils.infoRectVersion(), filename, Date.Now.ToShortDateString()))
                         Else
                             rb.addImage(0, aBmp)
                         End If

@@ -108,7 +108,7 @@ Partial Module Reports
                     rep.addSpace(4)
                     rep.addLines(0, ReportContent.getBlock("Seismic", "text"), SECTION_TEXT_FONT)
 
-                    Dim d = DesignSections(dsIndex)
+                    Dim d = MOD_3D_Project.DesignSections(dsIndex)
                     For s = 0 To 0
                         Dim stg = d.Stages
 
@@ -263,10 +263,10 @@ Partial Module Reports
                 cells(1, 1) = valida & "/" & invalida
                 ' Positions use the length unit and loads use the UnitS unit. These are read from
                 ' GeneralInfo each time the report is built.
-                cells(2, 1) = "(" & GeneralInfo().UnitL & ")"
-                cells(3, 1) = "(" & GeneralInfo().UnitL & ")"
-                cells(4, 1) = "(" & GeneralInfo().UnitS & ")"
-                cells(5, 1) = "(" & GeneralInfo().UnitS & ")"
+                cells(2, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitL & ")"
+                cells(3, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitL & ")"
+                cells(4, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitS & ")"
+                cells(5, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitS & ")"
 
                 For i = 0 To load.IsActive.GetUpperBound(0)
                     ' Stage numbers are zero-based, the same as in the seismic table.
@@ -297,7 +297,7 @@ Partial Module Reports
         Public Shared Function lineLoads(ByVal dsIndex As Integer) As XtraReport
             Try
                 Dim rep = New XtraReportBuilder
-                Dim d = DesignSections(dsIndex)
+                Dim d = MOD_3D_Project.DesignSections(dsIndex)
 
                 Dim loads = d.LineLoads
 
@@ -387,14 +387,14 @@ Partial Module Reports
                 cells(9, 0) = "qZ2"
                 cells(0, 1) = ""
                 cells(1, 1) = valida & "/" & invalida
-                cells(2, 1) = "(" & GeneralInfo().UnitL & ")"
-                cells(3, 1) = "(" & GeneralInfo().UnitL & ")"
-                cells(4, 1) = "(" & GeneralInfo().UnitS & ")"
-                cells(5, 1) = "(" & GeneralInfo().UnitS & ")"
-                cells(6, 1) = "(" & GeneralInfo().UnitL & ")"
-                cells(7, 1) = "(" & GeneralInfo().UnitL & ")"
-                cells(8, 1) = "(" & GeneralInfo().UnitS & ")"
-                cells(9, 1) = "(" & GeneralInfo().UnitS & ")"
+                cells(2, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitL & ")"
+                cells(3, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitL & ")"
+                cells(4, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitS & ")"
+                cells(5, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitS & ")"
+                cells(6, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitL & ")"
+                cells(7, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitL & ")"
+                cells(8, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitS & ")"
+                cells(9, 1) = "(" & MOD_3D_Project.GeneralInfo().UnitS & ")"
 
 
                 For i = 0 To load.Q.Count - 1

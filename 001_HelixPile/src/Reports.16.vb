@@ -13,7 +13,7 @@ Partial Module Reports
         ''' </summary>
         Public Shared Function surcharges(ByVal dsIndex As Integer) As XtraReport
             Try
-                Dim myloads = DesignSections(dsIndex).Surcharges
+                Dim myloads = MOD_3D_Project.DesignSections(dsIndex).Surcharges
 
                 Dim rb As New XtraReportBuilder
                 Dim t As XRLabel
@@ -82,7 +82,7 @@ Partial Module Reports
                 ' An inactive stage is turned into an exception so the catch returns Nothing.
                 ' Callers in this class only pass active stages.
                 If Not sp.IsActive(MyN) Then Throw New Exception
-                sp.MyPile.GenerateStressPointTable(sp.MyRes.StressPoints(MyN), Res, True, Project3D.GeneralInfo)
+                sp.MyPile.GenerateStressPointTable(sp.MyRes.StressPoints(MyN), Res, True, CountryLookup.Project3D.GeneralInfo)
                 ' Res starts as Nothing and is only usable if the generator call assigns it.
                 ' Otherwise GetUpperBound throws and this stage returns Nothing.
                 Dim uB1 = Res.GetUpperBound(0)
@@ -141,7 +141,7 @@ Partial Module Reports
                 ' An inactive stage is turned into an exception so the catch returns Nothing.
                 ' Callers in this class only pass active stages.
                 If Not sp.IsActive(MyN) Then Throw New Exception
-                sp.MyPile.GenerateStressPointTableLateral(sp.MyRes.StressPoints(MyN), Res, True, Project3D.GeneralInfo)
+                sp.MyPile.GenerateStressPointTableLateral(sp.MyRes.StressPoints(MyN), Res, True, CountryLookup.Project3D.GeneralInfo)
                 Dim uB1 = Res.GetUpperBound(0)
                 Dim Wws(uB1) As Integer
                 For iR = 0 To uB1
@@ -175,13 +175,13 @@ Partial Module Reports
                     ' A helical pile is named from HelicalAnchors by MyPile.Index. Other piles
                     ' list each depth segment with its section name.
                     If SP.IsHelical Then
-                        rb.addText(0, "Helical pile section: " & HelicalAnchors(SP.MyPile.Index).Name, SubReport.SECTION_TEXT_FONT)
+                        rb.addText(0, "Helical pile section: " & CountryLookup.HelicalAnchors(SP.MyPile.Index).Name, SubReport.SECTION_TEXT_FONT)
                     Else
                         rb.addText(0, "Pile sections with depth", SubReport.SECTION_TEXT_FONT)
                         For s = 0 To SP.MyPile.Li.Count - 1
                             ' Segment start and end depths are rounded to 3 decimals and followed
                             ' by the design section length unit.
-                            rb.addText(0, "From " & System.Math.Round(SP.MyPile.Li(s).Li, 3) & DS.ProjectInfo.UnitL & " to " & System.Math.Round(SP.MyPile.Li(s).Lf, 3) & DS.ProjectInfo.UnitL & " pile is: " & NonHelicalSections(SP.MyPile.Li(s).NonHelicalIndex).Name, SubReport.SECTION_TEXT_FONT)
+                            rb.addText(0, "From " & System.Math.Round(SP.MyPile.Li(s).Li, 3) & DS.ProjectInfo.UnitL & " to " & System.Math.Round(SP.MyPile.Li(s).Lf, 3) & DS.ProjectInfo.UnitL & " pile is: " & CountryLookup.NonHelicalSections(SP.MyPile.Li(s).NonHelicalIndex).Name, SubReport.SECTION_TEXT_FONT)
                         Next
                     End If
 
@@ -209,7 +209,7 @@ Partial Module Reports
                 ' An inactive stage is turned into an exception so the catch returns Nothing.
                 ' Callers in this class only pass active stages, so this covers direct calls.
                 If Not sp.IsActive(MyN) Then Throw New Exception
-                sp.MyRes.GenerateLateralAnalysisPointResultsTable(sp.MyRes.StressPoints(MyN), Res, True, Project3D.GeneralInfo, MyN)
+                sp.MyRes.GenerateLateralAnalysisPointResultsTable(sp.MyRes.StressPoints(MyN), Res, True, CountryLookup.Project3D.GeneralInfo, MyN)
                 Dim uB1 = Res.GetUpperBound(0)
                 Dim Wws(uB1) As Integer
                 For iR = 0 To uB1
@@ -258,7 +258,7 @@ Partial Module Reports
         ''' </summary>
         Public Shared Function PileGroupPileCapInput(ByVal dsIndex As Integer) As XtraReport
             Try
-                Dim myDS = DesignSections(dsIndex)
+                Dim myDS = MOD_3D_Project.DesignSections(dsIndex)
                 If myDS.Footings.Count = 0 Then Return Nothing
 
                 Dim rb As New XtraReportBuilder
@@ -280,7 +280,7 @@ Partial Module Reports
                     rb.addLine(0, "Shape: " & Foot.ReturnShapeDescription(), SubReport.SECTION_TEXT_FONT)
                     ' The length unit is appended once, after the base elevation only.
                     rb.addLine(0, "Coordinates: x= " & System.Math.Round(Foot.x, 3) & ", y= " & System.Math.Round(Foot.y, 3) & ", Base Elev.= " & System.Math.Round(Foot.z, 3) & myDS.ProjectInfo.UnitL, SubReport.SECTION_TEXT_FONT)
-                    rb.addLine(0, "Thickness T= " & System.Math.Round(Foot.T, 3) & GeneralInfo().UnitL, SubReport.SECTION_TEXT_FONT)
+                    rb.addLine(0, "Thickness T= " & System.Math.Round(Foot.T, 3) & MOD_3D_Project.GeneralInfo().UnitL, SubReport.SECTION_TEXT_FONT)
 
                     ' Shape codes: 0 rectangle, 1 radius, 2 rectangle with chamfer, 3 and 4 radius
                     ' to corners, 5 user defined (heading only). Any other value prints no
@@ -298,7 +298,7 @@ Partial Module Reports
                             rb.addLine(0, "User defined pile cap coordinates:", SubReport.SECTION_TEXT_FONT)
                     End Select
 
-                    rb.addLine(0, "Concrete material: " & Concrete(Foot.ConcMatIndex).Name, SubReport.SECTION_TEXT_FONT)
+                    rb.addLine(0, "Concrete material: " & CountryLookup.Concrete(Foot.ConcMatIndex).Name, SubReport.SECTION_TEXT_FONT)
 
                     If Foot.IgnorePileCapWeight Then
                         rb.addText(0, "Warning: Pile cap weight ignored.", SubReport.SECTION_TEXT_FONT)

@@ -22,7 +22,7 @@ Partial Public Class SubReport
     ''' </summary>
     Public Shared Function PileGroupPileCapMyycontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
         Try
-            Dim ds As MOD_DesignSection.DesignSection = DesignSections(dsIndex)
+            Dim ds As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
             If ds.Footings.Count = 0 Then Return Nothing
             Dim report As New XtraReportBuilder
             report.addPageBreak()
@@ -132,7 +132,7 @@ Partial Public Class SubReport
     End Function
     Public Shared Function PileCapSlabStripsSummaryResults(ByRef dsIndex As Integer, ByVal OptShowGraphs As Boolean) As DevExpress.XtraReports.UI.XtraReport
         Try
-            Dim ds As MOD_DesignSection.DesignSection = DesignSections(dsIndex)
+            Dim ds As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
             If ds.Footings.Count = 0 Then Return Nothing
             Dim report As New XtraReportBuilder
             report.addPageBreak()
@@ -227,7 +227,7 @@ Partial Public Class SubReport
         ' the exception path.
         MOD_Footings.Footing.ShowPunchingChecks = True
         Try
-            Dim ds As MOD_DesignSection.DesignSection = DesignSections(dsIndex)
+            Dim ds As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
             If ds.Footings.Count = 0 Then Return Nothing
             Dim report As New XtraReportBuilder
             report.addPageBreak()
@@ -434,14 +434,14 @@ Public Class ReportContent
     ''' project file name. Unknown placeholders stay as they are.
     ''' </summary>
     Private Shared Function replaceVariables(text As String, designSectionIndex As Integer, stageIndex As Integer) As String
-        text = text.Replace("{project_name}", DesignSections(designSectionIndex).ProjectInfo.Name)
-        text = text.Replace("{company_name}", DesignSections(designSectionIndex).ProjectInfo.Company)
-        text = text.Replace("{engineer_name}", DesignSections(designSectionIndex).ProjectInfo.Engineer)
-        text = text.Replace("{file_number}", DesignSections(designSectionIndex).ProjectInfo.FileNumber)
+        text = text.Replace("{project_name}", MOD_3D_Project.DesignSections(designSectionIndex).ProjectInfo.Name)
+        text = text.Replace("{company_name}", MOD_3D_Project.DesignSections(designSectionIndex).ProjectInfo.Company)
+        text = text.Replace("{engineer_name}", MOD_3D_Project.DesignSections(designSectionIndex).ProjectInfo.Engineer)
+        text = text.Replace("{file_number}", MOD_3D_Project.DesignSections(designSectionIndex).ProjectInfo.FileNumber)
         text = text.Replace("{current_time_stamp}", Date.Now().ToString)
         text = text.Replace("{current_date}", Date.Now().ToShortDateString)
         text = text.Replace("{design_section_number}", designSectionIndex.ToString)
-        text = text.Replace("{design_section_name}", DesignSections(designSectionIndex).Name)
+        text = text.Replace("{design_section_name}", MOD_3D_Project.DesignSections(designSectionIndex).Name)
         text = text.Replace("{file_name_full}", MyProjectFilename)
         Try
             If MyProjectFilename = "" Or MyProjectFilename Is Nothing Then

@@ -27,8 +27,8 @@ Partial Module Reports
         Try
             Dim i_i As Integer = 0
 
-            Dim ds As DesignSection
-            ds = DesignSections(dsIndex)
+            Dim ds As MOD_DesignSection.DesignSection
+            ds = MOD_3D_Project.DesignSections(dsIndex)
 
             ' An uncalculated section has no results to report. Callers treat Nothing as "skip
             ' this section".
@@ -339,12 +339,12 @@ Partial Module Reports
                                 y += 32
                             Case ReportSectionEnum.LateralAnalysis_PYup
                                 'draw Pile PYup
-                                Dim il As XtraReport = SubReport.InsertPYresponse(DesignSections(dsIndex))
+                                Dim il As XtraReport = SubReport.InsertPYresponse(MOD_3D_Project.DesignSections(dsIndex))
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
                             Case ReportSectionEnum.LateralAnalysis_TorqueTime
                                 'draw Pile Torque over Time
-                                Dim il As XtraReport = SubReport.InstallationTorqueTable(DesignSections(dsIndex).Supports(0), dsIndex)
+                                Dim il As XtraReport = SubReport.InstallationTorqueTable(MOD_3D_Project.DesignSections(dsIndex).Supports(0), dsIndex)
 
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
@@ -353,7 +353,7 @@ Partial Module Reports
                             Case ReportSectionEnum.axialResults
                             Case ReportSectionEnum.lateralResults
                                 'draw Pile Stress points
-                                Dim il As XtraReport = SubReport.StressPointsAlongPile(DesignSections(dsIndex).Supports(0), dsIndex)
+                                Dim il As XtraReport = SubReport.StressPointsAlongPile(MOD_3D_Project.DesignSections(dsIndex).Supports(0), dsIndex)
 
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
@@ -362,14 +362,14 @@ Partial Module Reports
 
                             Case ReportSectionEnum.LateralAnalysis_Y_Stress_Points
                                 'draw Pile Stress points
-                                Dim il As XtraReport = SubReport.StressPointsAlongPileLateral(DesignSections(dsIndex).Supports(0), dsIndex)
+                                Dim il As XtraReport = SubReport.StressPointsAlongPileLateral(MOD_3D_Project.DesignSections(dsIndex).Supports(0), dsIndex)
 
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
 
                             Case ReportSectionEnum.LateralAnalysis_Results_Table
                                 'draw Pile Stress points
-                                Dim il As XtraReport = SubReport.StressPointsAlongPileLateralTableResults(DesignSections(dsIndex).Supports(0), dsIndex, ds)
+                                Dim il As XtraReport = SubReport.StressPointsAlongPileLateralTableResults(MOD_3D_Project.DesignSections(dsIndex).Supports(0), dsIndex, ds)
 
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
@@ -377,7 +377,7 @@ Partial Module Reports
 
                             Case ReportSectionEnum.PileStageEQuationsCritical
 
-                                Dim il As XtraReport = SubReport.InsertPileStageEquationsCritical(DesignSections(dsIndex))
+                                Dim il As XtraReport = SubReport.InsertPileStageEquationsCritical(MOD_3D_Project.DesignSections(dsIndex))
 
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
@@ -385,7 +385,7 @@ Partial Module Reports
                             Case ReportSectionEnum.LoadGroupData
                                 'Stage Statistics/Surcharge/Load Group
 
-                                Dim il As XtraReport = SubReport.LoadGroupData(DesignSections(dsIndex), dsIndex, 0)
+                                Dim il As XtraReport = SubReport.LoadGroupData(MOD_3D_Project.DesignSections(dsIndex), dsIndex, 0)
 
                                 InsertReport(rep, il, y, False, False)
                                 y += 32
@@ -441,7 +441,7 @@ Partial Module Reports
 
                             Case ReportSectionEnum.PileStageSummary
 
-                                Dim r As XtraReport = SubReport.PileGroupPileIndividualStageSummary(DesignSections(dsIndex))
+                                Dim r As XtraReport = SubReport.PileGroupPileIndividualStageSummary(MOD_3D_Project.DesignSections(dsIndex))
                                 InsertReport(rep, r, y, False, False)
                                 y += 32
 
@@ -488,7 +488,7 @@ Partial Module Reports
         Try
             ' No design sections means nothing to report. Returns Nothing instead of throwing on
             ' GetUpperBound.
-            If DesignSections() Is Nothing Then Return Nothing
+            If MOD_3D_Project.DesignSections() Is Nothing Then Return Nothing
 
             Dim i_i As Integer
             Dim cv As XtraReport
@@ -574,10 +574,10 @@ Partial Module Reports
 
             End With
 
-            For i_i = 0 To DesignSections.GetUpperBound(0)
+            For i_i = 0 To MOD_3D_Project.DesignSections.GetUpperBound(0)
                 ' A section is added only if it is both calculated and marked for inclusion.
                 ' Uncalculated sections would return Nothing anyway.
-                If DesignSections(i_i).IsCalculated And DesignSections(i_i).IncludeInReport Then
+                If MOD_3D_Project.DesignSections(i_i).IsCalculated And MOD_3D_Project.DesignSections(i_i).IncludeInReport Then
                     ' Global is off because the global pages were already added once above.
                     Dim f As XtraReport = createReportFromTemplate(templ, i_i, False, True, OptionIncludeWallElementsB)
                     If Not f Is Nothing Then
@@ -607,7 +607,7 @@ Partial Module Reports
         Try
             ' No design sections means nothing to report. Returns Nothing instead of throwing on
             ' GetUpperBound.
-            If DesignSections() Is Nothing Then Return Nothing
+            If MOD_3D_Project.DesignSections() Is Nothing Then Return Nothing
 
             Dim i_i As Integer
 
@@ -618,8 +618,8 @@ Partial Module Reports
             ' and the loop below replaces it with the first calculated section. If no section is
             ' calculated, rep stays Nothing and the function returns Nothing.
             rep = createReportFromTemplate(templ, 0, True, False, OptionIncludeWallElementsB)
-            While (i_i <= DesignSections.GetUpperBound(0))
-                If DesignSections(i_i).IsCalculated Then
+            While (i_i <= MOD_3D_Project.DesignSections.GetUpperBound(0))
+                If MOD_3D_Project.DesignSections(i_i).IsCalculated Then
                     rep = createReportFromTemplate(templ, i_i, True, False, OptionIncludeWallElementsB)
                     Exit While
                 End If
@@ -642,8 +642,8 @@ Partial Module Reports
             Dim i_j As Integer
             ' Starts after the section that supplied the global pages. Each later calculated
             ' section adds only its local pages, so global content is not repeated.
-            For i_j = i_i + 1 To DesignSections.GetUpperBound(0)
-                If DesignSections(i_j).IsCalculated Then
+            For i_j = i_i + 1 To MOD_3D_Project.DesignSections.GetUpperBound(0)
+                If MOD_3D_Project.DesignSections(i_j).IsCalculated Then
 
                     cv = createReportFromTemplate(templ, i_j, False, True, OptionIncludeWallElementsB)
                     If Not cv Is Nothing Then

@@ -294,10 +294,10 @@ Partial Module Reports
                 R.addLines(0, ReportContent.getBlock("StructuralMaterials", "text"), SECTION_TEXT_FONT)
 
                 'Steel
-                R.addSubreport(0, structuralMaterial(0, Steel))
-                R.addSubreport(0, structuralMaterial(1, Concrete))
-                R.addSubreport(0, structuralMaterial(2, RebarSteel))
-                R.addSubreport(0, structuralMaterial(4, Timber))
+                R.addSubreport(0, structuralMaterial(0, ModMain.Steel))
+                R.addSubreport(0, structuralMaterial(1, ModMain.Concrete))
+                R.addSubreport(0, structuralMaterial(2, ModMain.RebarSteel))
+                R.addSubreport(0, structuralMaterial(4, ModMain.Timber))
                 R.addSubreport(0, structuralMaterial(3, UserMat))
 
                 'Close the document

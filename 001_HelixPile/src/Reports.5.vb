@@ -36,14 +36,14 @@ Partial Module Reports
 
                 ' The sketch is drawn 570 wide on a 622-wide bitmap, with the vertical origin
                 ' raised 50 above ZoGen.
-                Call UpdateExcavationStages(DesignSections(dsIndex), g, 570, 780,
-                                            DesignSections(dsIndex).Stages(stIndex),
-                                            DesignSections(dsIndex).MyInfo,
-                                            DesignSections(dsIndex).GlobalXY,
+                Call MOD_DesignSection.UpdateExcavationStages(MOD_3D_Project.DesignSections(dsIndex), g, 570, 780,
+                                            MOD_3D_Project.DesignSections(dsIndex).Stages(stIndex),
+                                            MOD_3D_Project.DesignSections(dsIndex).MyInfo,
+                                            MOD_3D_Project.DesignSections(dsIndex).GlobalXY,
                                             stIndex, XoGen, ZoGen - 50, ShowInfoOnSideInReports, ShowAssumptionsOnBottomReports, True, DrawMyResults, dsIndex, False, False, 0, 0)
 
                 If Reports.useInfoRectInSketches Then
-                    builder.addImage(0, Utils.insertInfoRectangle(img, DesignSections(dsIndex).Stages(stIndex).Name, Project3D.GeneralInfo.Engineer, Project3D.GeneralInfo.Company, Utils.infoRectOwner, Utils.infoRectVersion, ProjFile, Date.Now.ToShortDateString))
+                    builder.addImage(0, Utils.insertInfoRectangle(img, MOD_3D_Project.DesignSections(dsIndex).Stages(stIndex).Name, CountryLookup.Project3D.GeneralInfo.Engineer, CountryLookup.Project3D.GeneralInfo.Company, Utils.infoRectOwner, Utils.infoRectVersion, ProjFile, Date.Now.ToShortDateString))
                 Else
                     builder.addImage(0, img)
                 End If
@@ -70,8 +70,8 @@ Partial Module Reports
             Dim builder As XtraReportBuilder = New XtraReportBuilder()
 
             Try
-                Dim DS As DesignSection
-                DS = DesignSections(dsIndex)
+                Dim DS As MOD_DesignSection.DesignSection
+                DS = MOD_3D_Project.DesignSections(dsIndex)
 
                 ' Defaults to the last stage. The sketch replaces this with the first support's
                 ' critical check stage.
@@ -187,7 +187,7 @@ Partial Module Reports
 
                         ShowInfoOnSideInReports = True
 
-                        Call UpdateExcavationStages(DS, g, gx, gy,
+                        Call MOD_DesignSection.UpdateExcavationStages(DS, g, gx, gy,
                                                     DS.Stages(stIndex),
                                                     DS.MyInfo,
                                                     DS.GlobalXY,
@@ -209,7 +209,7 @@ Partial Module Reports
 
                                 ' The only argument that differs from the first sketch call is the
                                 ' True after dsIndex. The caption ties it to y-y loading.
-                                Call UpdateExcavationStages(DS, g, gx, gy,
+                                Call MOD_DesignSection.UpdateExcavationStages(DS, g, gx, gy,
                                         DS.Stages(stIndex),
                                         DS.MyInfo,
                                         DS.GlobalXY,

@@ -21,7 +21,7 @@ Partial Module Reports
             Try
 
 
-                Dim MyDesignSection As DesignSection = DesignSections(dsIndex)
+                Dim MyDesignSection As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
                 Dim NumStages = (MyDesignSection.Stages.GetUpperBound(0))
                 Dim DATA(,) As String
 
@@ -95,7 +95,7 @@ Partial Module Reports
                         NumStages = MyDesignSection.Supports(0).MyRes.iSTmaxCHK
                         ShowInfoOnSideInReports = True
                         Show_Assumptions = False
-                        UpdateExcavationStages(MyDesignSection, myG, drawHeight, drawWidth, MyDesignSection.Stages(NumStages), MyDesignSection.ProjectInfo, MyDesignSection.GlobalXY, NumStages, 50, 100, ShowInfoOnSideInReports, False, False, DrawMyResults, dsIndex, False, False, 0, 0)
+                        MOD_DesignSection.UpdateExcavationStages(MyDesignSection, myG, drawHeight, drawWidth, MyDesignSection.Stages(NumStages), MyDesignSection.ProjectInfo, MyDesignSection.GlobalXY, NumStages, 50, 100, ShowInfoOnSideInReports, False, False, DrawMyResults, dsIndex, False, False, 0, 0)
                     Catch ex As Exception
 
                     End Try
@@ -138,7 +138,7 @@ Partial Module Reports
 
                 End If
 
-                If MyDesignSection.DeepFNDanalysisMode = DesignSection.enumDeepFNDAnalysisMode.SinglePile Then
+                If MyDesignSection.DeepFNDanalysisMode = MOD_DesignSection.DesignSection.enumDeepFNDAnalysisMode.SinglePile Then
 
                     If MyDesignSection.Supports.Count > 0 Then
                         'create table with critical stages
@@ -301,7 +301,7 @@ Partial Module Reports
 
                 ' Lateral results are shown only in single pile mode and are read from the first
                 ' support.
-                If MyDesignSection.LateralAnalysisToBePerformed And MyDesignSection.DeepFNDanalysisMode = DesignSection.enumDeepFNDAnalysisMode.SinglePile Then
+                If MyDesignSection.LateralAnalysisToBePerformed And MyDesignSection.DeepFNDanalysisMode = MOD_DesignSection.DesignSection.enumDeepFNDAnalysisMode.SinglePile Then
                     DATA = Nothing
                     MyDesignSection.Supports(0).MyRes.GenerateLateralPY_ResultTable(DATA, MyDesignSection)
 

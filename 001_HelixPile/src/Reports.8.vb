@@ -25,19 +25,19 @@ Partial Module Reports
 
                 'Find the last soil number used
                 Dim i As Integer
-                i = Project3D.Soils.Count - 1              '0 based
+                i = MOD_3D_Project.Project3D.Soils.Count - 1              '0 based
 
                 'SOILLAYER TABLE
                 XRB.addSpace(4)
                 XRB.addLines(0, ReportContent.getBlock("SoilLayers", "text"), SECTION_TEXT_FONT)
                 Dim UsedSoils() As Integer
-                MODsoils.UsedSoilsInAllDesignSections(DesignSections, Project3D.Borings, UsedSoils)
+                MODsoils.UsedSoilsInAllDesignSections(MOD_3D_Project.DesignSections, MOD_3D_Project.Project3D.Borings, UsedSoils)
 
                 'Are there design sections for lateral
                 Dim LateralAnalysis As Boolean
                 ' Indexing DesignSections(0) needs at least one design section. Without one it
                 ' throws and the whole section comes back as Nothing.
-                LateralAnalysis = DesignSections(0).LateralAnalysisToBePerformed(DesignSections)
+                LateralAnalysis = MOD_3D_Project.DesignSections(0).LateralAnalysisToBePerformed(MOD_3D_Project.DesignSections)
 
                 'Use the soils used in the design sections
                 i = UsedSoils.GetUpperBound(0)
@@ -64,17 +64,17 @@ Partial Module Reports
                 TS(5, 0) = "Su"
                 TS(6, 0) = "qBond"
                 TS(0, 1) = " "
-                TS(1, 1) = "(" + Project3D.GeneralInfo.UnitDS + ")"
-                TS(2, 1) = "(" + Project3D.GeneralInfo.UnitDS + ")"
+                TS(1, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitDS + ")"
+                TS(2, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitDS + ")"
                 TS(3, 1) = "(deg)"
-                TS(4, 1) = "(" + Project3D.GeneralInfo.UnitC + ")"
-                TS(5, 1) = "(" + Project3D.GeneralInfo.UnitC + ")"
-                TS(6, 1) = "(" + Project3D.GeneralInfo.UnitQ + ")"
+                TS(4, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitC + ")"
+                TS(5, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitC + ")"
+                TS(6, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitQ + ")"
                 'Nonlateral data
                 TS(7, 0) = "Elastic"
                 TS(7, 1) = "model"
                 TS(8, 0) = "E"
-                TS(8, 1) = "(" + Project3D.GeneralInfo.UnitS + ")"
+                TS(8, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitS + ")"
                 TS(9, 0) = "Exponent"
                 TS(9, 1) = "-"
                 TS(10, 0) = "Color"
@@ -84,25 +84,25 @@ Partial Module Reports
                 For SL = 0 To i
                     Dim ii As Integer
                     ii = UsedSoils(SL)
-                    TS(0, SL + 2) = Project3D.Soils(ii).Name
-                    TS(1, SL + 2) = Math.Round(Project3D.Soils(ii).gt, 2).ToString
-                    TS(2, SL + 2) = Math.Round(Project3D.Soils(ii).gd, 2).ToString
-                    TS(3, SL + 2) = Math.Round(Project3D.Soils(ii).FR, 2).ToString
-                    TS(4, SL + 2) = Math.Round(Project3D.Soils(ii).c, 2).ToString     'cohesion
+                    TS(0, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).Name
+                    TS(1, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).gt, 2).ToString
+                    TS(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).gd, 2).ToString
+                    TS(3, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).FR, 2).ToString
+                    TS(4, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).c, 2).ToString     'cohesion
                     ' Su is shown only for SoilType 1. Every other type shows N/A.
-                    If Project3D.Soils(ii).SoilType = 1 Then      'cohesive
-                        TS(5, SL + 2) = Math.Round(Project3D.Soils(ii).Su, 2).ToString
+                    If MOD_3D_Project.Project3D.Soils(ii).SoilType = 1 Then      'cohesive
+                        TS(5, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).Su, 2).ToString
                     Else
                         TS(5, SL + 2) = "N/A"     'Su
                     End If
-                    TS(6, SL + 2) = Math.Round(Project3D.Soils(ii).Bond, 2).ToString    'bond stress
+                    TS(6, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).Bond, 2).ToString    'bond stress
                     ' The Color cell gets a blank text. Its swatch comes from the BackColor set
                     ' after the table is built.
                     TS(10, SL + 2) = " "
                     ' The exponent defaults to "-". Only the exponential model overwrites it.
                     TS(9, SL + 2) = "-"
                     'Elastic
-                    Select Case Project3D.Soils(ii).Model
+                    Select Case MOD_3D_Project.Project3D.Soils(ii).Model
                         Case 0      'linear
                             TS(7, SL + 2) = "Linear"
                         Case 1      'exponential
@@ -115,7 +115,7 @@ Partial Module Reports
                         Case 3
                             TS(7, SL + 2) = "SIMC"
                     End Select
-                    TS(8, SL + 2) = Math.Round(Project3D.Soils(ii).E, 2)
+                    TS(8, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).E, 2)
                 Next SL
                 XRB.addSpace(4)
                 Dim TB As DevExpress.XtraReports.UI.XRTable
@@ -125,12 +125,12 @@ Partial Module Reports
                     ' The table built here has one more row ahead of the data than TS does, so TS
                     ' row SL is coloured at table row SL + 1. With three used soils (i = 2), the
                     ' loop colours table rows 3 to 5.
-                    TB.Rows(SL + 1).Cells(10).BackColor = Project3D.Soils(UsedSoils(SL - 2)).Color
+                    TB.Rows(SL + 1).Cells(10).BackColor = MOD_3D_Project.Project3D.Soils(UsedSoils(SL - 2)).Color
                 Next SL
                 XRB.addLine(0, " ", SECTION_TEXT_FONT)
 
                 'Soils for ULT bearing
-                If DesignSections(0).UsesUserDefinedBearing(DesignSections) Then
+                If MOD_3D_Project.DesignSections(0).UsesUserDefinedBearing(MOD_3D_Project.DesignSections) Then
                     XRB.addLines(0, "Atleast one design section uses user defined values for bearing:", SECTION_TEXT_FONT)
                     'Fill array and create table
                     Dim ColWs2(1) As Integer
@@ -138,16 +138,16 @@ Partial Module Reports
                     TS2(0, 0) = "Name"
                     TS2(1, 0) = "q.Bearing.ULT"
                     TS2(0, 1) = " "
-                    TS2(1, 1) = "(" + Project3D.GeneralInfo.UnitS + ")"
+                    TS2(1, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitS + ")"
                     ColWs2(0) = 80
                     ColWs2(1) = 120
                     For SL = 0 To i
                         Dim iii As Integer
                         iii = UsedSoils(SL)
-                        TS2(0, SL + 2) = Project3D.Soils(iii).Name
+                        TS2(0, SL + 2) = MOD_3D_Project.Project3D.Soils(iii).Name
                         ' This table uses one more decimal than the project setting. For example,
                         ' RoundF = 2 gives 3 decimals.
-                        TS2(1, SL + 2) = Math.Round(Project3D.Soils(iii).qBearingULT, Project3D.GeneralInfo.RoundF + 1)
+                        TS2(1, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(iii).qBearingULT, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
                     Next SL
                     XRB.addTable(0, "Soil type user defined Ultimate bearing values", ColWs2, TS2, BorderSide.All, TABLE_FONT, 2, True)
                 End If
@@ -173,9 +173,9 @@ Partial Module Reports
                     TS3(6, 0) = "krm"       'efficiency of mass of rock
                     TS3(0, 1) = " "
                     TS3(1, 1) = "Model"
-                    TS3(2, 1) = "(" + Project3D.GeneralInfo.UnitFSUB + ")"
+                    TS3(2, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitFSUB + ")"
                     TS3(3, 1) = " "
-                    TS3(4, 1) = "(" + Project3D.GeneralInfo.UnitS + ")"
+                    TS3(4, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitS + ")"
                     TS3(5, 1) = "(%)"
                     TS3(6, 1) = " "
                     Dim modelS As String = " "
@@ -183,7 +183,7 @@ Partial Module Reports
                     For SL = 0 To i
                         Dim ii As Integer
                         ii = UsedSoils(SL)
-                        TS3(0, SL + 2) = Project3D.Soils(ii).Name
+                        TS3(0, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).Name
                         ' Every lateral column starts as "-", so the columns that don't belong to
                         ' the soil's p-y model stay marked as not applicable.
                         TS3(1, SL + 2) = "-"
@@ -197,7 +197,7 @@ Partial Module Reports
                         modelS = " "
                         ' Cases are matched by value, so the order of Case 6 before Case 3 has no
                         ' effect.
-                        Select Case Project3D.Soils(ii).PYmodel
+                        Select Case MOD_3D_Project.Project3D.Soils(ii).PYmodel
                             Case 0      'sand API
                                 modelS = "Sand API"
                                 TS3(2, SL + 2) = Math.Round(Project3D.Soils(ii).kReese, Project3D.GeneralInfo.RoundF)
@@ -231,7 +231,7 @@ Partial Module Reports
                         ' This uses the same one-row offset as the first table, but here the
                         ' colour goes on the Name column (cell 0) instead of the blank Color
                         ' column.
-                        TB3.Rows(SL + 1).Cells(0).BackColor = Project3D.Soils(UsedSoils(SL - 2)).Color
+                        TB3.Rows(SL + 1).Cells(0).BackColor = MOD_3D_Project.Project3D.Soils(UsedSoils(SL - 2)).Color
                     Next SL
                     XRB.addLine(0, " ", SECTION_TEXT_FONT)
                 End If
@@ -317,20 +317,20 @@ Partial Module Reports
                 TS(15, 0) = "WireModel"
 
                 TS(0, 1) = ""
-                TS(1, 1) = "(" + Project3D.GeneralInfo.UnitFy + ")"
-                TS(2, 1) = "(" + Project3D.GeneralInfo.UnitFy + ")"
-                TS(3, 1) = "(" + Project3D.GeneralInfo.UnitD + ")"
+                TS(1, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitFy + ")"
+                TS(2, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitFy + ")"
+                TS(3, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitD + ")"
                 TS(4, 1) = "Strands"
-                TS(5, 1) = "(" + Project3D.GeneralInfo.UnitD + ")"
-                TS(6, 1) = "(" + Project3D.GeneralInfo.UnitA + ")"
-                TS(7, 1) = "(" + Project3D.GeneralInfo.UnitFy + ")"
-                TS(8, 1) = "(" + Project3D.GeneralInfo.UnitF + ")"
-                TS(9, 1) = "(" + Project3D.GeneralInfo.UnitF + ")"
-                TS(10, 1) = "(" + Project3D.GeneralInfo.UnitQ + ")"
+                TS(5, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitD + ")"
+                TS(6, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitA + ")"
+                TS(7, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitFy + ")"
+                TS(8, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitF + ")"
+                TS(9, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitF + ")"
+                TS(10, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitQ + ")"
                 TS(11, 1) = ""
                 TS(12, 1) = ""
-                TS(13, 1) = "(" + Project3D.GeneralInfo.UnitF + ")"
-                TS(14, 1) = "(" + Project3D.GeneralInfo.UnitF + ")"
+                TS(13, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitF + ")"
+                TS(14, 1) = "(" + MOD_3D_Project.Project3D.GeneralInfo.UnitF + ")"
                 ' The header names both wire labels. Each row then shows only the one that
                 ' applies.
                 TS(15, 1) = STres + "/" + LTres

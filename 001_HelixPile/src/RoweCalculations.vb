@@ -51,7 +51,7 @@ Module RoweCalculations
                 ' converted to the units of MaterialTable(0). The chart bounds below only make
                 ' sense in those units. dcs uses UC.L while p0s uses UC.D.
                 If projinf.UnitSystem > 1 Then
-                    Dim UC = DetermineUnitConvertor(UnitConversions.MaterialTable(projinf.UnitSystem - 1), UnitConversions.MaterialTable(0))
+                    Dim UC = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(projinf.UnitSystem - 1), UnitConversions.MaterialTable(0))
                     PRz *= UC.E * (UC.Dx ^ BinaryResources.GetDouble(11)) / UC.L
                     dcs *= UC.L
                     p0s *= UC.D

@@ -7,14 +7,14 @@ Partial Module SectionModule
         Public Function returnTotalprestressForce() As Double
             Dim Fp As Double = Nothing
             If Prestress.PrestressBarLayout = PrestressLayoutEnum.SingleLine Then
-                Fp = Prestress.PrestressSet_NbarsX * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * Project3D.ei(Prestress.PrestressBarIndex).nwh)
+                Fp = Prestress.PrestressSet_NbarsX * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh)
             ElseIf Prestress.PrestressBarLayout = PrestressLayoutEnum.TwoLine Then
-                Fp = (Prestress.PrestressSet_NbarsX * 2 + 2 * (Prestress.PrestressSet_NbarsX - 2)) * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * Project3D.ei(Prestress.PrestressBarIndex).nwh)
+                Fp = (Prestress.PrestressSet_NbarsX * 2 + 2 * (Prestress.PrestressSet_NbarsX - 2)) * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh)
             ElseIf Prestress.PrestressBarLayout = PrestressLayoutEnum.RectangularGrid Then
-                Fp = (2 * (Prestress.PrestressSet_NbarsX + Prestress.PrestressSet_NbarsY)) * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * Project3D.ei(Prestress.PrestressBarIndex).nwh)
+                Fp = (2 * (Prestress.PrestressSet_NbarsX + Prestress.PrestressSet_NbarsY)) * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh)
             ElseIf Prestress.PrestressBarLayout = PrestressLayoutEnum.ThreeOrMoreLines Then
                 For j = 0 To Prestress.Layers.Count - 1
-                    Fp += Prestress.Layers(j).nBars * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * Project3D.ei(Prestress.PrestressBarIndex).nwh)
+                    Fp += Prestress.Layers(j).nBars * (Prestress.jackPercentage / BinaryResources.GetDouble(88) * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh)
                 Next
             End If
 
@@ -24,14 +24,14 @@ Partial Module SectionModule
         Public Function ReturnTotalprestressTensionCap() As Double
             Dim Fp As Double = Nothing
             If Prestress.PrestressBarLayout = PrestressLayoutEnum.SingleLine Then
-                Fp = Prestress.PrestressSet_NbarsX * Project3D.ei(Prestress.PrestressBarIndex).nwh
+                Fp = Prestress.PrestressSet_NbarsX * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh
             ElseIf Prestress.PrestressBarLayout = PrestressLayoutEnum.TwoLine Then
-                Fp = (Prestress.PrestressSet_NbarsX * 2 + 2 * (Prestress.PrestressSet_NbarsX - 2)) * Project3D.ei(Prestress.PrestressBarIndex).nwh
+                Fp = (Prestress.PrestressSet_NbarsX * 2 + 2 * (Prestress.PrestressSet_NbarsX - 2)) * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh
             ElseIf Prestress.PrestressBarLayout = PrestressLayoutEnum.RectangularGrid Then
-                Fp = (2 * (Prestress.PrestressSet_NbarsX + Prestress.PrestressSet_NbarsY)) * Project3D.ei(Prestress.PrestressBarIndex).nwh
+                Fp = (2 * (Prestress.PrestressSet_NbarsX + Prestress.PrestressSet_NbarsY)) * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh
             ElseIf Prestress.PrestressBarLayout = PrestressLayoutEnum.ThreeOrMoreLines Then
                 For j = 0 To Prestress.Layers.Count - 1
-                    Fp += Prestress.Layers(j).nBars * Project3D.ei(Prestress.PrestressBarIndex).nwh
+                    Fp += Prestress.Layers(j).nBars * MOD_3D_Project.Project3D.ei(Prestress.PrestressBarIndex).nwh
                 Next
             End If
             Return Fp
@@ -160,17 +160,17 @@ Partial Module SectionModule
             Dim endS As String = Nothing
             Select Case Me.Type
                 Case 0
-                    endS = TextDecoder.Decode(Nothing, 59450) & Math.Round(FlangeWidth, Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 60284) & Math.Round(Height, Project3D.GeneralInfo.ah)  'bxh
+                    endS = TextDecoder.Decode(Nothing, 59450) & Math.Round(FlangeWidth, MOD_3D_Project.Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 60284) & Math.Round(Height, MOD_3D_Project.Project3D.GeneralInfo.ah)  'bxh
                 Case 4
-                    endS = GeometryHelpers.ConfigTextTwo & Math.Round(Height, Project3D.GeneralInfo.ah) & GeneralInfo.d  'Dia
+                    endS = GeometryHelpers.ConfigTextTwo & Math.Round(Height, MOD_3D_Project.Project3D.GeneralInfo.ah) & MOD_3D_Project.GeneralInfo.d  'Dia
                 Case 7
-                    endS = GeometryHelpers.ConfigTextTwo & TextDecoder.Decode(Nothing, 58723) & Math.Round(Height, Project3D.GeneralInfo.ah) & GeneralInfo.d & TextDecoder.Decode(Nothing, 57807) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode(Nothing, 61888) & Math.Round(Dinside, Project3D.GeneralInfo.ah) & GeneralInfo.d
+                    endS = GeometryHelpers.ConfigTextTwo & TextDecoder.Decode(Nothing, 58723) & Math.Round(Height, MOD_3D_Project.Project3D.GeneralInfo.ah) & MOD_3D_Project.GeneralInfo.d & TextDecoder.Decode(Nothing, 57807) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode(Nothing, 61888) & Math.Round(Dinside, MOD_3D_Project.Project3D.GeneralInfo.ah) & MOD_3D_Project.GeneralInfo.d
                 Case 8
-                    endS = TextDecoder.Decode(Nothing, 63011) & Math.Round(Height, Project3D.GeneralInfo.ah) & GeneralInfo.d
+                    endS = TextDecoder.Decode(Nothing, 63011) & Math.Round(Height, MOD_3D_Project.Project3D.GeneralInfo.ah) & MOD_3D_Project.GeneralInfo.d
                 Case 1
-                    endS = TextDecoder.Decode(Nothing, 60024) & Math.Round(Height, Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 57917) &
-                       Math.Round(FlangeWidth, Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 57507) &
-                       Math.Round(FlangeThickness, Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 59029) & Math.Round(WebThickness, Project3D.GeneralInfo.ah)
+                    endS = TextDecoder.Decode(Nothing, 60024) & Math.Round(Height, MOD_3D_Project.Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 57917) &
+                       Math.Round(FlangeWidth, MOD_3D_Project.Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 57507) &
+                       Math.Round(FlangeThickness, MOD_3D_Project.Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 59029) & Math.Round(WebThickness, MOD_3D_Project.Project3D.GeneralInfo.ah)
                 Case 9
                     endS = TextDecoder.Decode(Nothing, 58609)
             End Select
@@ -182,21 +182,21 @@ Partial Module SectionModule
             Dim endS As String = Nothing
             Select Case Me.Type
                 Case 0
-                    endS = TextDecoder.Decode(Nothing, 61233) & Math.Round(FlangeWidth, Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 57579) & Math.Round(Height, Project3D.GeneralInfo.ah)
+                    endS = TextDecoder.Decode(Nothing, 61233) & Math.Round(FlangeWidth, MOD_3D_Project.Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 57579) & Math.Round(Height, MOD_3D_Project.Project3D.GeneralInfo.ah)
                 Case 4
-                    endS = TextDecoder.Decode(Nothing, 57673) & GeometryHelpers.ConfigTextTwo & Math.Round(Height, Project3D.GeneralInfo.ah) & GeneralInfo.d 'Dia
+                    endS = TextDecoder.Decode(Nothing, 57673) & GeometryHelpers.ConfigTextTwo & Math.Round(Height, MOD_3D_Project.Project3D.GeneralInfo.ah) & MOD_3D_Project.GeneralInfo.d 'Dia
                 Case 7
-                    endS = TextDecoder.Decode(Nothing, 59007) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode(Nothing, 57659) & Math.Round(Height, Project3D.GeneralInfo.ah) & GeneralInfo.d & TextDecoder.Decode(Nothing, 60796) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode(Nothing, 58714) & Math.Round(Dinside, Project3D.GeneralInfo.ah) & GeneralInfo.d
+                    endS = TextDecoder.Decode(Nothing, 59007) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode(Nothing, 57659) & Math.Round(Height, MOD_3D_Project.Project3D.GeneralInfo.ah) & MOD_3D_Project.GeneralInfo.d & TextDecoder.Decode(Nothing, 60796) & GeometryHelpers.ConfigTextTwo & TextDecoder.Decode(Nothing, 58714) & Math.Round(Dinside, MOD_3D_Project.Project3D.GeneralInfo.ah) & MOD_3D_Project.GeneralInfo.d
                 Case 8
-                    endS = TextDecoder.Decode(Nothing, 60099) & Math.Round(Height, Project3D.GeneralInfo.ah) & GeneralInfo.d
+                    endS = TextDecoder.Decode(Nothing, 60099) & Math.Round(Height, MOD_3D_Project.Project3D.GeneralInfo.ah) & MOD_3D_Project.GeneralInfo.d
                 Case 1
-                    endS = TextDecoder.Decode(Nothing, 59351) & Math.Round(Height, Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 58495) &
-                       Math.Round(FlangeWidth, Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 57763) &
-                       Math.Round(FlangeThickness, Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 58263) & Math.Round(WebThickness, Project3D.GeneralInfo.ah)
+                    endS = TextDecoder.Decode(Nothing, 59351) & Math.Round(Height, MOD_3D_Project.Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 58495) &
+                       Math.Round(FlangeWidth, MOD_3D_Project.Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 57763) &
+                       Math.Round(FlangeThickness, MOD_3D_Project.Project3D.GeneralInfo.ah) & TextDecoder.Decode(Nothing, 58263) & Math.Round(WebThickness, MOD_3D_Project.Project3D.GeneralInfo.ah)
                 Case 9
                     endS = TextDecoder.Decode(Nothing, 57413)
                     If Me.SteelSecHasConc = True Then
-                        endS &= TextDecoder.Decode(Nothing, 58780) & Math.Round(Height, Project3D.GeneralInfo.ah) & GeneralInfo.d
+                        endS &= TextDecoder.Decode(Nothing, 58780) & Math.Round(Height, MOD_3D_Project.Project3D.GeneralInfo.ah) & MOD_3D_Project.GeneralInfo.d
                     End If
             End Select
 
@@ -211,7 +211,7 @@ Partial Module SectionModule
                 For j = 0 To Me.SteelBeams.Count - 1
 
                     If Not Me.SteelBeams(j).IsInterior Then  'not interior
-                        endS = Me.SteelBeams(j).SteelSection.Section & TextDecoder.Decode(Nothing, 60543) & Math.Round(Me.SteelBeams(j).SteelSection.Fy, Project3D.GeneralInfo.RoundingDigits) & GeneralInfo.m
+                        endS = Me.SteelBeams(j).SteelSection.Section & TextDecoder.Decode(Nothing, 60543) & Math.Round(Me.SteelBeams(j).SteelSection.Fy, MOD_3D_Project.Project3D.GeneralInfo.RoundingDigits) & MOD_3D_Project.GeneralInfo.m
                         ns.Add(endS)
                     End If
 
@@ -227,7 +227,7 @@ Partial Module SectionModule
             If Me.HasSteelBeams AndAlso Me.SteelBeams IsNot Nothing AndAlso Me.SteelBeams.Count > 0 Then
                 For j = 0 To Me.SteelBeams.Count - 1
                     If Me.SteelBeams(j).IsInterior Then  'interior
-                        endS = Me.SteelBeams(j).SteelSection.Section & TextDecoder.Decode(Nothing, 61672) & Math.Round(Me.SteelBeams(j).SteelSection.Fy, Project3D.GeneralInfo.RoundingDigits) & GeneralInfo.m
+                        endS = Me.SteelBeams(j).SteelSection.Section & TextDecoder.Decode(Nothing, 61672) & Math.Round(Me.SteelBeams(j).SteelSection.Fy, MOD_3D_Project.Project3D.GeneralInfo.RoundingDigits) & MOD_3D_Project.GeneralInfo.m
                         ns.Add(endS)
                     End If
                 Next

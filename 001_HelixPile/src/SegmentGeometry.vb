@@ -29,8 +29,8 @@ Module SegmentGeometry
             Copy_Cope(Me.CopeTopL, n.CopeTopL)
             Copy_Cope(Me.CopeBottomR, n.CopeBottomR)
             Copy_Cope(Me.CopeTopR, n.CopeTopR)
-            For Each pt As DataPoint In Me.Outline
-                Dim pt2 As New DataPoint
+            For Each pt As GraphDrawing2.DataPoint In Me.Outline
+                Dim pt2 As New GraphDrawing2.DataPoint
                 pt2.X = pt.X
                 pt2.Y = pt.Y
                 n.Outline.Add(pt2)
@@ -49,35 +49,35 @@ Module SegmentGeometry
 
             'start with lower left corner
             If Me.CopeBottomL.Active Then
-                Me.Outline.Add(New DataPoint With {.X = X0 + Me.CopeBottomL.HorizontalCut * u.Span, .Y = Y0})
-                Me.Outline.Add(New DataPoint With {.X = X0, .Y = Y0 + Me.CopeBottomL.VerticalCut * u.Span})
+                Me.Outline.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.CopeBottomL.HorizontalCut * u.Span, .Y = Y0})
+                Me.Outline.Add(New GraphDrawing2.DataPoint With {.X = X0, .Y = Y0 + Me.CopeBottomL.VerticalCut * u.Span})
             Else
-                Me.Outline.Add(New DataPoint With {.X = X0, .Y = Y0})
+                Me.Outline.Add(New GraphDrawing2.DataPoint With {.X = X0, .Y = Y0})
             End If
 
             'move to top left corner
             If Me.CopeTopL.Active Then
-                Me.Outline.Add(New DataPoint With {.X = X0 + Me.OffsetTop * u.Span, .Y = Y0 + Me.Height - (Me.CopeTopL.VerticalCut * u.Span)})
-                Me.Outline.Add(New DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.CopeTopL.HorizontalCut * u.Span, .Y = Y0 + Me.Height})
+                Me.Outline.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.OffsetTop * u.Span, .Y = Y0 + Me.Height - (Me.CopeTopL.VerticalCut * u.Span)})
+                Me.Outline.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.CopeTopL.HorizontalCut * u.Span, .Y = Y0 + Me.Height})
             Else
-                Me.Outline.Add(New DataPoint With {.X = X0 + Me.OffsetTop * u.Span, .Y = Y0 + Me.Height})
+                Me.Outline.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.OffsetTop * u.Span, .Y = Y0 + Me.Height})
             End If
 
             'go to top right corner
             If Me.CopeTopR.Active Then
-                Me.Outline.Add(New DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.Btop - (Me.CopeTopR.HorizontalCut * u.Span), .Y = Y0 + Me.Height})
-                Me.Outline.Add(New DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.Btop, .Y = Y0 + Me.Height - (Me.CopeTopR.VerticalCut * u.Span)})
+                Me.Outline.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.Btop - (Me.CopeTopR.HorizontalCut * u.Span), .Y = Y0 + Me.Height})
+                Me.Outline.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.Btop, .Y = Y0 + Me.Height - (Me.CopeTopR.VerticalCut * u.Span)})
             Else
-                Me.Outline.Add(New DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.Btop, .Y = Y0 + Me.Height})
+                Me.Outline.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.Btop, .Y = Y0 + Me.Height})
             End If
 
 
             'go to lower right corner
             If Me.CopeBottomR.Active Then
-                Me.Outline.Add(New DataPoint With {.X = X0 + Me.Width, .Y = Y0 + (Me.CopeBottomR.VerticalCut * u.Span)})
-                Me.Outline.Add(New DataPoint With {.X = X0 + Me.Width - (Me.CopeBottomR.HorizontalCut * u.Span), .Y = Y0})
+                Me.Outline.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.Width, .Y = Y0 + (Me.CopeBottomR.VerticalCut * u.Span)})
+                Me.Outline.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.Width - (Me.CopeBottomR.HorizontalCut * u.Span), .Y = Y0})
             Else
-                Me.Outline.Add(New DataPoint With {.X = X0 + Me.Width, .Y = Y0})
+                Me.Outline.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.Width, .Y = Y0})
             End If
 
             'check for repeated points
@@ -92,44 +92,44 @@ Module SegmentGeometry
         End Sub
 
         Public Function GenerateLeftSidePTS(ByRef X0 As Double, ByRef Y0 As Double, ByRef u As ProjectInfoHelper.ProjectInfo2) As Generic.List(Of GraphDrawing2.DataPoint)
-            Dim rtn As New Generic.List(Of DataPoint)
+            Dim rtn As New Generic.List(Of GraphDrawing2.DataPoint)
 
             'start with lower left corner
             If Me.CopeBottomL.Active Then
-                rtn.Add(New DataPoint With {.X = X0 + Me.CopeBottomL.HorizontalCut * u.Span, .Y = Y0})
-                rtn.Add(New DataPoint With {.X = X0, .Y = Y0 + Me.CopeBottomL.VerticalCut * u.Span})
+                rtn.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.CopeBottomL.HorizontalCut * u.Span, .Y = Y0})
+                rtn.Add(New GraphDrawing2.DataPoint With {.X = X0, .Y = Y0 + Me.CopeBottomL.VerticalCut * u.Span})
             Else
-                rtn.Add(New DataPoint With {.X = X0, .Y = Y0})
+                rtn.Add(New GraphDrawing2.DataPoint With {.X = X0, .Y = Y0})
             End If
 
             'move to top left corner
             If Me.CopeTopL.Active Then
-                rtn.Add(New DataPoint With {.X = X0 + Me.OffsetTop * u.Span, .Y = Y0 + Me.Height - (Me.CopeTopL.VerticalCut * u.Span)})
-                rtn.Add(New DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.CopeTopL.HorizontalCut * u.Span, .Y = Y0 + Me.Height})
+                rtn.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.OffsetTop * u.Span, .Y = Y0 + Me.Height - (Me.CopeTopL.VerticalCut * u.Span)})
+                rtn.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.CopeTopL.HorizontalCut * u.Span, .Y = Y0 + Me.Height})
             Else
-                rtn.Add(New DataPoint With {.X = X0 + Me.OffsetTop * u.Span, .Y = Y0 + Me.Height})
+                rtn.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.OffsetTop * u.Span, .Y = Y0 + Me.Height})
             End If
 
             Return rtn
         End Function
         Public Function GenerateRigthSidePTS(ByRef X0 As Double, ByRef Y0 As Double, ByRef u As ProjectInfoHelper.ProjectInfo2) As Generic.List(Of GraphDrawing2.DataPoint)
-            Dim rtn As New Generic.List(Of DataPoint)
+            Dim rtn As New Generic.List(Of GraphDrawing2.DataPoint)
 
             'go to top right corner
             If Me.CopeTopR.Active Then
-                rtn.Add(New DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.Btop - (Me.CopeTopR.HorizontalCut * u.Span), .Y = Y0 + Me.Height})
-                rtn.Add(New DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.Btop, .Y = Y0 + Me.Height - (Me.CopeTopR.VerticalCut * u.Span)})
+                rtn.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.Btop - (Me.CopeTopR.HorizontalCut * u.Span), .Y = Y0 + Me.Height})
+                rtn.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.Btop, .Y = Y0 + Me.Height - (Me.CopeTopR.VerticalCut * u.Span)})
             Else
-                rtn.Add(New DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.Btop, .Y = Y0 + Me.Height})
+                rtn.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.OffsetTop * u.Span + Me.Btop, .Y = Y0 + Me.Height})
             End If
 
 
             'go to lower right corner
             If Me.CopeBottomR.Active Then
-                rtn.Add(New DataPoint With {.X = X0 + Me.Width, .Y = Y0 + (Me.CopeBottomR.VerticalCut * u.Span)})
-                rtn.Add(New DataPoint With {.X = X0 + Me.Width - (Me.CopeBottomR.HorizontalCut * u.Span), .Y = Y0})
+                rtn.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.Width, .Y = Y0 + (Me.CopeBottomR.VerticalCut * u.Span)})
+                rtn.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.Width - (Me.CopeBottomR.HorizontalCut * u.Span), .Y = Y0})
             Else
-                rtn.Add(New DataPoint With {.X = X0 + Me.Width, .Y = Y0})
+                rtn.Add(New GraphDrawing2.DataPoint With {.X = X0 + Me.Width, .Y = Y0})
             End If
 
             Return rtn
@@ -317,7 +317,7 @@ Module SegmentGeometry
             'Assemble Points from the collection of blocks
 
             If cl.Count = 0 Then Return Nothing
-            Dim rtn As New Generic.List(Of DataPoint)
+            Dim rtn As New Generic.List(Of GraphDrawing2.DataPoint)
             If cl.Count = 1 Then
                 'there is only one block
                 cl(0).SetCoordinates(x, y, gamma, u)

@@ -76,7 +76,7 @@ Partial Module SettlementFitting
                     ' Fix deserialized solutions that have rEur=0 (from older project files)
                     If solutions(m).EurRatio = 0 Then solutions(m).EurRatio = BinaryResources.GetDouble(43)
 
-                    Dim FEMmodel_solution_new As SoilLayer2 = solutions(m)
+                    Dim FEMmodel_solution_new As EarthPressure.SoilLayer2 = solutions(m)
                     Dim isAcceseptedTmp1 As Boolean = False
                     Dim mutationRange As Double
                     mutationRange = If(isGroundOnly = True, BinaryResources.GetDouble(9), BinaryResources.GetDouble(3))
@@ -236,7 +236,7 @@ Partial Module SettlementFitting
 
             For Each m As Integer In layersToMutate
                 If m >= 0 AndAlso m < solutions.Count AndAlso solutions(m).UseInVariation AndAlso Not mutatedSolutions.Contains(m) Then
-                    Dim FEMmodel_solution_new As SoilLayer2 = solutions(m)
+                    Dim FEMmodel_solution_new As EarthPressure.SoilLayer2 = solutions(m)
                     If rng.NextDouble() <= mutationRate Then
 
 

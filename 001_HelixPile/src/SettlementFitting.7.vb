@@ -82,7 +82,7 @@ Partial Module SettlementFitting
             Else
                 Dim DepthOpenCut As Double = curDepth + If(CountryLookup.GeneralInfo().UnitSystem = GetInt(0), GetDouble(85), GetDouble(43))
                 For d1 As Double = GetDouble(8) To DepthOpenCut Step GetDouble(17)
-                    Dim lNo = LayerAt_XYZ_Simple(GetInt(1), GetDouble(8), d1, m, Nothing)
+                    Dim lNo = UnitConversions.LayerAt_XYZ_Simple(GetInt(1), GetDouble(8), d1, m, Nothing)
                     If lNo <= GetInt(1) Then Continue For
                     Dim li = m.Layers(lNo).a
                     If li < GetInt(1) OrElse li >= c.Count OrElse Not c(li).UseInVariation Then Continue For
@@ -114,7 +114,7 @@ Partial Module SettlementFitting
 
                 If r.ProjectInfo.UnitSystem > GetInt(0) Then
                     Dim uniT = GetInt(0)
-                    Dim Factor = DetermineUnitConvertor(uniT, r.ProjectInfo.UnitSystem)
+                    Dim Factor = UnitConversions.DetermineUnitConvertor(uniT, r.ProjectInfo.UnitSystem)
                     samc *= Factor.CohesionCoefficient
                     saeci *= Factor.SectionModulus
                     saec *= Factor.SectionModulus

@@ -18,7 +18,7 @@ Partial Module ShearDesign
                                  ByRef ResultTable As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim SpacingLimit As Double
-            Dim UC As UnitConversion
+            Dim UC As UnitConversions.UnitConversion
             Dim Vs_SeismicOK As Double
 
             Dim bSeis As Double = Section.ShearSpacingVertical
@@ -74,7 +74,7 @@ Partial Module ShearDesign
             ColShearForce.Add_SimpleEqual(TextDecoder.Decode("", 62778), TextDecoder.Decode("", 57502),
                                           Round(SMax, BinaryResources.GetInt(3)), TextDecoder.Decode("", 62852))
 
-            Dim IsNoOutput As ProjectInfo2
+            Dim IsNoOutput As ProjectInfoHelper.ProjectInfo2
             Dim Index As Integer = BinaryResources.GetInt(0)
             ProjectInfoHelper.ResetProjectInfo(IsNoOutput, Index)
 

@@ -4,7 +4,7 @@ Partial Friend Module ShearDesign
         Public Function AREMA_2021_Vu_CIRCOL(ByRef concU As ConcreteSection, L1 As Double, LL1 As Double, ByRef IsOverstress As Boolean, ByRef DesignedVary As Boolean, ByRef ErrString As String, inputUnitTypeE As Integer, ByRef DesignedBe As Double, ByRef WarningSteelCode As Boolean, ByRef Section As ConcreteCode, Vmax As Double, ByRef isVsup170 As Boolean, ByRef UnitData As FractionBuilder, ByRef NumData As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim maxSpacing As Double
-            Dim unitFt As UnitConversion
+            Dim unitFt As UnitConversions.UnitConversion
             Dim Vu As Double
             Dim VsVs As Double
             Dim Vc As Double
@@ -14,7 +14,7 @@ Partial Friend Module ShearDesign
             Dim H_coreD As Double, Ac As Double
             Dim minVs4Vc As Double
             Dim pw As Double
-            Dim projectInfo As ProjectInfo2
+            Dim projectInfo As ProjectInfoHelper.ProjectInfo2
             Dim spiralT As Double
             Dim spiralSpacing As Double
             Dim rhoS As Double, rhoSmin As Double

@@ -286,7 +286,7 @@ Module SheetPileTools
                 ending(0) = ChrW(9)
                 Dim tline() As String
                 Dim newline = "Shape Designation"
-                Smart_DecimalStringReplace(str7, newline)
+                UnitConversions.Smart_DecimalStringReplace(str7, newline)
                 tline = str7.Split(ending)
 
                 If StrComp(ShapesStr.ToUpper(), tline(0).ToUpper(), CompareMethod.Text) = 0 Then
@@ -307,7 +307,7 @@ Module SheetPileTools
                     aSheetPileData.Sxx = CDbl(tline(14))
                     aSheetPileData.Alpha = CDbl(tline(15))
                     If l0Type <> LengthUnitConvertor Then
-                        Dim unit_Cm As UnitConversions.UnitConversion = DetermineUnitConvertor(MaterialTable(l0Type - 1), MaterialTable(LengthUnitConvertor - 1))
+                        Dim unit_Cm As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(MaterialTable(l0Type - 1), MaterialTable(LengthUnitConvertor - 1))
                         ModifyUnits_SheetPile(aSheetPileData, unit_Cm, IsDatabaseMetric)
                     End If
                     Exit Do
@@ -371,7 +371,7 @@ Module SheetPileTools
             Loop
 
             Dim Newline As String = "|"
-            Smart_DecimalStringReplace(strTotal, Newline)
+            UnitConversions.Smart_DecimalStringReplace(strTotal, Newline)
 
             Dim textEnd As Integer = strTotal.Length
             Dim textStart As Integer = 0
@@ -402,7 +402,7 @@ Module SheetPileTools
                     aSheetPileData.HotRolled = tline
                     textStart += tline.Length + 1
                     Dim l0Type As Integer
-                    l0Type = CInt(GetTextToCharNew(strTotal, textStart, ChrW(829)))
+                    l0Type = CInt(UnitConversions.GetTextToCharNew(strTotal, textStart, ChrW(829)))
 
                     tline = GetTextToChar(strTotal, textStart, textEnd, "|", True)
                     aSheetPileData.Area = CDbl(tline)
@@ -442,7 +442,7 @@ Module SheetPileTools
 
 
                     If l0Type <> LengthUnitConvertor Then
-                        Dim unit_Cm As UnitConversions.UnitConversion = DetermineUnitConvertor(MaterialTable(l0Type - 1), MaterialTable(LengthUnitConvertor - 1))
+                        Dim unit_Cm As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(MaterialTable(l0Type - 1), MaterialTable(LengthUnitConvertor - 1))
                         ModifyUnits_SheetPile(aSheetPileData, unit_Cm, IsDatabaseMetric)
                     End If
                     Exit Sub
@@ -505,7 +505,7 @@ Module SheetPileTools
                 str7 = LineInput(FileNo)
                 Dim newline = "Shape Designation"
 
-                Smart_DecimalStringReplace(str7, newline)
+                UnitConversions.Smart_DecimalStringReplace(str7, newline)
 
                 Dim ending(0) As Char
                 ending(0) = ChrW(9)
@@ -524,7 +524,7 @@ Module SheetPileTools
                 ShapeStaticProp.Add(PropValue)
 
                 If l0Type <> LengthUnitConvertor Then
-                    Dim unit_Cm As UnitConversions.UnitConversion = DetermineUnitConvertor(MaterialTable(l0Type - 1), MaterialTable(LengthUnitConvertor - 1))
+                    Dim unit_Cm As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(MaterialTable(l0Type - 1), MaterialTable(LengthUnitConvertor - 1))
                     ShapeStaticProp(indexer) *= unit_Cm.Dx
                     ShapeAreaProp(indexer) *= unit_Cm.CrossSectionArea / unit_Cm.L
                     ShapeGeomProp(indexer) *= unit_Cm.Weight
@@ -591,7 +591,7 @@ Module SheetPileTools
 
                 str7 = LineInput(FileNo)
                 Dim newline = "Shape Designation"
-                Smart_DecimalStringReplace(str7, newline)
+                UnitConversions.Smart_DecimalStringReplace(str7, newline)
                 Dim ending(0) As Char
                 ending(0) = ChrW(9)
                 Dim tline() As String
@@ -610,7 +610,7 @@ Module SheetPileTools
                     ShapeStaticProp.Add(PropValue)
 
                     If l0Type <> LengthUnitConvertor Then
-                        Dim unit_Cm As UnitConversions.UnitConversion = DetermineUnitConvertor(MaterialTable(l0Type - 1), MaterialTable(LengthUnitConvertor - 1))
+                        Dim unit_Cm As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(MaterialTable(l0Type - 1), MaterialTable(LengthUnitConvertor - 1))
                         ShapeStaticProp(indexer) *= unit_Cm.Dx
                         ShapeAreaProp(indexer) *= unit_Cm.CrossSectionArea / unit_Cm.L
                         ShapeGeomProp(indexer) *= unit_Cm.Weight
@@ -1176,28 +1176,28 @@ Module SheetPileTools
     End Function
     Public Sub CombinedSheetPileAdditionalData_FromString(ByRef CppmaText As String, ByRef mCombinedSheetPileAdditionalData As CombinedSheetPileData, ByRef Vrsn As Double, ByRef dlmchar As String, ByRef ends As Integer)
 
-        GetTextToCharNew(CppmaText, ends, ChrW(13))
-        mCombinedSheetPileAdditionalData.SystemWidth = CDbl(GetTextToCharNew(CppmaText, ends, ChrW(13)))
-        mCombinedSheetPileAdditionalData.SectionValueOne = CDbl(GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueTwo = CDbl(GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueThree = CDbl(GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueFour = CDbl(GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueB = CDbl(GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueB1 = CDbl(GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueB2 = CDbl(GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SectionValueB3 = CDbl(GetTextToCharNew(CppmaText, ends, ChrW(13)))
+        UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13))
+        mCombinedSheetPileAdditionalData.SystemWidth = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13)))
+        mCombinedSheetPileAdditionalData.SectionValueOne = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueTwo = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueThree = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueFour = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueB = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueB1 = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueB2 = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SectionValueB3 = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13)))
 
-        mCombinedSheetPileAdditionalData.Sxx1 = CDbl(GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.Sxx2 = CDbl(GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SxxB2 = CDbl(GetTextToCharNew(CppmaText, ends, ChrW(13)))
+        mCombinedSheetPileAdditionalData.Sxx1 = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.Sxx2 = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SxxB2 = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13)))
 
-        mCombinedSheetPileAdditionalData.SteelBeamIndexBeam = CInt(GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SteelBeamIndexConnectors = CInt(GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.SteelBeamIndexSheet = CInt(GetTextToCharNew(CppmaText, ends, ChrW(13)))
+        mCombinedSheetPileAdditionalData.SteelBeamIndexBeam = CInt(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SteelBeamIndexConnectors = CInt(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.SteelBeamIndexSheet = CInt(UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13)))
 
-        mCombinedSheetPileAdditionalData.Perimeter = CDbl(GetTextToCharNew(CppmaText, ends, dlmchar))
-        mCombinedSheetPileAdditionalData.PerimeterAlt = CDbl(GetTextToCharNew(CppmaText, ends, ChrW(13)))
-        GetTextToCharNew(CppmaText, ends, ChrW(13))
+        mCombinedSheetPileAdditionalData.Perimeter = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, dlmchar))
+        mCombinedSheetPileAdditionalData.PerimeterAlt = CDbl(UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13)))
+        UnitConversions.GetTextToCharNew(CppmaText, ends, ChrW(13))
 
     End Sub
     Public Function SheetPileMatches(ByRef aSheetPileData As SheetPileSection, ByRef bSheetPileData As SheetPileSection) As Boolean

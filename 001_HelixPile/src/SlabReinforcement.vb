@@ -51,12 +51,12 @@ Partial Friend Module SlabReinforcement
     Public Sub WriteRebarsOfSlabsToXML(ByRef writer As Xml.XmlWriter, ByRef _ProgPath As String, ByRef slb As Slab)
         writer.WriteStartElement("Layers")
         writer.WriteAttributeString("type", "A")
-        WriteRebarToXML(writer, CStr(0), slb.BottomRebars(0), "Top")
+        SlabDesign.WriteRebarToXML(writer, CStr(0), slb.BottomRebars(0), "Top")
         writer.WriteEndElement()
 
         writer.WriteStartElement("Layers")
         writer.WriteAttributeString("type", "A")
-        WriteRebarToXML(writer, CStr(1), slb.BottomRebars2(0), "Top")
+        SlabDesign.WriteRebarToXML(writer, CStr(1), slb.BottomRebars2(0), "Top")
         writer.WriteEndElement()
     End Sub
 
@@ -405,10 +405,10 @@ Partial Friend Module SlabReinforcement
             Me.Type = Option01
             Me.Description = DefaultOcoLabel
 
-            Me.BottomRebars = {Rebars(0)}
+            Me.BottomRebars = {CountryLookup.Rebars(0)}
             Me.Edge_Is_Fixed = True
 
-            Me.BottomRebars2 = {Rebars(0)}
+            Me.BottomRebars2 = {CountryLookup.Rebars(0)}
 
             Me.OffsetX = 0.08
             Me.LayerAreaX = {0.08}
@@ -417,10 +417,10 @@ Partial Friend Module SlabReinforcement
             Me.Direction = 0
             Me.RebarMatIndex = 0
             Me.ConcMatIndex = 0
-            Me.ConcreteStrength = Concrete(Me.ConcMatIndex).Fc
-            Me.SteelYield = RebarSteel(Me.RebarMatIndex).Ft(0)
-            Me.DesignConcreteStrength = Concrete(Me.ConcMatIndex).Fc
-            Me.DesignSteelYield = RebarSteel(Me.RebarMatIndex).Ft(0)
+            Me.ConcreteStrength = CountryLookup.Concrete(Me.ConcMatIndex).Fc
+            Me.SteelYield = CountryLookup.RebarSteel(Me.RebarMatIndex).Ft(0)
+            Me.DesignConcreteStrength = CountryLookup.Concrete(Me.ConcMatIndex).Fc
+            Me.DesignSteelYield = CountryLookup.RebarSteel(Me.RebarMatIndex).Ft(0)
         End Sub
     End Class
 

@@ -5,7 +5,7 @@ Partial Friend Module SlopeStability
 
         If UseCoefficientRadio = False Then
             kprankine = (1 + Math.Sin(frictionAngle * pi / 180)) / (1 - Math.Sin(frictionAngle * pi / 180))
-            kpString = GetKpString("Kp = ", frictionAngle, 0, 0, 0, 0, True)
+            kpString = EarthPressure.GetKpString("Kp = ", frictionAngle, 0, 0, 0, 0, True)
         Else
             Select Case Stage.CoeffType
                 Case 1
@@ -64,7 +64,7 @@ Partial Friend Module SlopeStability
         Dim xi, yj As Double
         Dim xLoop, xtmp, ytmp, YsurfaceStart As Double
 
-        YsurfaceStart = Y_Surface(MaxIndex, X0, Stage, Wall, Project, False)
+        YsurfaceStart = SurfaceCalculations.Y_Surface(MaxIndex, X0, Stage, Wall, Project, False)
         If reverse Then
             InvSinga = Math.Tan(Angle * pi / 180 + pi / 4)
         Else
@@ -77,7 +77,7 @@ Partial Friend Module SlopeStability
 
 
         xLoop = YsurfaceStart
-        If Find_Line_SurfaceIntersectionFromPoint(X0, GroundWaterTable, InvSinga, xi, yj, GeoX, Geoy, reverse, ICsup, ICinf) Then
+        If StageArrayUtils.Find_Line_SurfaceIntersectionFromPoint(X0, GroundWaterTable, InvSinga, xi, yj, GeoX, Geoy, reverse, ICsup, ICinf) Then
             Xint = xi
             Yint = yj
             If ICsup > ICinf Then

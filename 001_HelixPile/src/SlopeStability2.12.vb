@@ -273,9 +273,9 @@ Partial Module SlopeStability2
         End If
 
         If version >= 3.4052 Then
-            a.SoilNails_CalculateMobilizationFromIteration = GetTextToCharNew(a2, Lp2, seperator)
-            a.SoilNails_MobilizationInteractionFactor = GetTextToCharNew(a2, Lp2, seperator)
-            a.SoilsNails_MinMobilizationFactor = GetTextToCharNew(a2, Lp2)
+            a.SoilNails_CalculateMobilizationFromIteration = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.SoilNails_MobilizationInteractionFactor = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.SoilsNails_MinMobilizationFactor = UnitConversions.GetTextToCharNew(a2, Lp2)
         Else
             a.SoilNails_CalculateMobilizationFromIteration = False
             a.SoilNails_MobilizationInteractionFactor = 0
@@ -284,24 +284,24 @@ Partial Module SlopeStability2
 
 
         If version >= 3.4103 Then
-            a.IsNailSpacingFixed = GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
+            a.IsNailSpacingFixed = UnitConversions.GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
         Else
             a.IsNailSpacingFixed = False
         End If
 
         If version >= 3.4053 Then
-            a.MP_ApplyForceCorrectionsForNails = GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
-            a.AUTO_Use = GetTextToCharNew(a2, Lp2, seperator)
-            a.AUTO_DXi = GetTextToCharNew(a2, Lp2, seperator)
-            a.AUTO_DYi = GetTextToCharNew(a2, Lp2, seperator)
-            a.AUTO_nP = GetTextToCharNew(a2, Lp2, seperator)
-            a.AUTO_XLmin = GetTextToCharNew(a2, Lp2, seperator)
-            a.AUTO_XLmax = GetTextToCharNew(a2, Lp2, seperator)
-            a.AUTO_XRmin = GetTextToCharNew(a2, Lp2, seperator)
-            a.AUTO_XRmax = GetTextToCharNew(a2, Lp2, seperator)
-            a.AUTO_MaxIter = GetTextToCharNew(a2, Lp2, seperator)
-            a.ForceTolerance = GetTextToCharNew(a2, Lp2, seperator)
-            a.ExamineForceTol = GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
+            a.MP_ApplyForceCorrectionsForNails = UnitConversions.GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
+            a.AUTO_Use = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.AUTO_DXi = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.AUTO_DYi = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.AUTO_nP = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.AUTO_XLmin = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.AUTO_XLmax = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.AUTO_XRmin = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.AUTO_XRmax = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.AUTO_MaxIter = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.ForceTolerance = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.ExamineForceTol = UnitConversions.GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
         Else
             a.AUTO_Use = False
             a.AUTO_DXi = BinaryResources.GetDouble(9)
@@ -318,7 +318,7 @@ Partial Module SlopeStability2
 
 
         If version >= 3.407 Then
-            a.CenterSearchMethod = GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
+            a.CenterSearchMethod = UnitConversions.GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
         ElseIf useSlope Then
             If useCenter Then
                 a.CenterSearchMethod = 1
@@ -334,29 +334,29 @@ Partial Module SlopeStability2
         End If
 
         If version >= 3.4051 Then
-            a.UseFactorForTiebackShear = GetTextToCharNew(a2, Lp2, seperator)
-            a.FactorTiebackShear = GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
+            a.UseFactorForTiebackShear = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.FactorTiebackShear = UnitConversions.GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
         Else
             a.UseFactorForTiebackShear = False
             a.FactorTiebackShear = 0.67
         End If
         a.IgnoreTiebackNormalAtWall = False
         If version >= 3.48 Then
-            a.IgnoreTiebackNormalAtWall = GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
+            a.IgnoreTiebackNormalAtWall = UnitConversions.GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
         End If
 
 
         a.UseAvailableNailShearMethod = False
         If version >= 3.49 Then
-            a.UseAvailableNailShearMethod = GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
+            a.UseAvailableNailShearMethod = UnitConversions.GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
         End If
         a.LimitNegativeAngle = True
         a.NegAngLim = BinaryResources.GetDouble(2718)
         a.ForceUltimateWallShear = False
         If version >= 3.4106 Then
-            a.ForceUltimateWallShear = GetTextToCharNew(a2, Lp2, seperator)
-            a.LimitNegativeAngle = GetTextToCharNew(a2, Lp2, seperator)
-            a.NegAngLim = GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
+            a.ForceUltimateWallShear = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.LimitNegativeAngle = UnitConversions.GetTextToCharNew(a2, Lp2, seperator)
+            a.NegAngLim = UnitConversions.GetTextToCharNew(a2, Lp2, ChrW(BinaryResources.GetInt(24)))
         End If
         Return Lp2
     End Function

@@ -443,7 +443,7 @@ SKIP:
 
                 Dim dpMinSO1 As New SoilReinforcement.Support
                 Dim iCode As Integer = 20
-                REDIM_Support_Results(stage, dpMinSO1, False, project.Slabs, section.ProjectInfo)
+                SoilReinforcement.REDIM_Support_Results(stage, dpMinSO1, False, project.Slabs, section.ProjectInfo)
 
                 CopySupport(support, dpMinSO1, False, True, True)
                 dpMinSO1.Lfree = Math.Sqrt((support.BaseOffset - xp) ^ 2 + (support.Elevation - yp) ^ 2)

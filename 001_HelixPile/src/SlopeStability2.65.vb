@@ -13,28 +13,28 @@ Partial Module SlopeStability2
         ''' </summary>
         Public Sub FromString(ByRef Pos As Integer, ByRef Text As String, ByRef Separator As String, ByRef Version As Double)
 
-            Name = GetTextToCharNew(Text, Pos)
-            TiebackIndex = GetTextToCharNew(Text, Pos, Separator, True)
-            Ltotal = GetTextToCharNew(Text, Pos, Separator, True)
-            Lfree = GetTextToCharNew(Text, Pos, Separator, True)
-            Lfix = GetTextToCharNew(Text, Pos, Separator, True)
-            Angle = GetTextToCharNew(Text, Pos, Separator, True)
-            Spacing = GetTextToCharNew(Text, Pos, Separator, True)
-            IsPermanent = GetTextToCharNew(Text, Pos, Separator, True)
-            ExamineInternal = GetTextToCharNew(Text, Pos, Separator, True)
-            IncludeShear = GetTextToCharNew(Text, Pos, Separator, True)
-            AnchorX = GetTextToCharNew(Text, Pos, Separator, True)
-            AnchorZ = GetTextToCharNew(Text, Pos, Separator, True)
-            StartX = GetTextToCharNew(Text, Pos, Separator, True)
-            StartZ = GetTextToCharNew(Text, Pos, Separator, True)
-            EndX = GetTextToCharNew(Text, Pos, Separator, True)
-            EndZ = GetTextToCharNew(Text, Pos, Separator, True)
-            nDIV = GetTextToCharNew(Text, Pos, Separator, True)
+            Name = UnitConversions.GetTextToCharNew(Text, Pos)
+            TiebackIndex = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            Ltotal = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            Lfree = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            Lfix = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            Angle = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            Spacing = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            IsPermanent = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            ExamineInternal = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            IncludeShear = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            AnchorX = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            AnchorZ = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            StartX = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            StartZ = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            EndX = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            EndZ = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+            nDIV = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
 
-            DesignLoad = GetTextToCharNew(Text, Pos)
+            DesignLoad = UnitConversions.GetTextToCharNew(Text, Pos)
             ' Files older than 3.249 carry no UsePercentageLoss field, so nothing is read for it.
             If (Version >= 3.249) Then
-                UsePercentageLoss = GetTextToCharNew(Text, Pos)
+                UsePercentageLoss = UnitConversions.GetTextToCharNew(Text, Pos)
             Else
                 UsePercentageLoss = 0
             End If
@@ -42,33 +42,33 @@ Partial Module SlopeStability2
             ' Older files have no plate angle, so it is derived from Angle; for example, Angle 15
             ' gives AnglePlate 20.5.
             If Version >= 3.248 Then
-                AnglePlate = GetTextToCharNew(Text, Pos)
+                AnglePlate = UnitConversions.GetTextToCharNew(Text, Pos)
             Else
                 AnglePlate = Angle + 5.5
             End If
             ' This is an upper bound, not a count: 3 means stages 0 to 3, four records.
-            Dim NstagesC As Integer = GetTextToCharNew(Text, Pos)
+            Dim NstagesC As Integer = UnitConversions.GetTextToCharNew(Text, Pos)
 
             ' Preserve keeps any values already held; the loop below then overwrites every index.
             RedimInputParameters(NstagesC)
             For i = 0 To NstagesC
-                IsActive(i) = GetTextToCharNew(Text, Pos, Separator, True)
-                UseCapacityLoss(i) = GetTextToCharNew(Text, Pos, Separator, True)
-                CapLoss(i) = GetTextToCharNew(Text, Pos, Separator, True)
-                Tcorroded(i) = GetTextToCharNew(Text, Pos, Separator, True)
-                UseCustomCap(i) = GetTextToCharNew(Text, Pos, Separator, True)
+                IsActive(i) = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+                UseCapacityLoss(i) = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+                CapLoss(i) = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+                Tcorroded(i) = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+                UseCustomCap(i) = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
                 ' Each stage record ends with Chr(24) rather than Separator.
-                CustomCap(i) = GetTextToCharNew(Text, Pos, Chr(24))
+                CustomCap(i) = UnitConversions.GetTextToCharNew(Text, Pos, Chr(24))
             Next
 
             ' Before 3.24 the plate block is absent and fixed defaults are used instead.
             If Version >= 3.24 Then
-                UsePlate = GetTextToCharNew(Text, Pos, Separator, True)
-                PlateIndex = GetTextToCharNew(Text, Pos, Separator, True)
-                PlatePositionOption = GetTextToCharNew(Text, Pos, Separator, True)
-                PlateConnectOffset = GetTextToCharNew(Text, Pos, Separator, True)
-                PlateUseUserStrength = GetTextToCharNew(Text, Pos, Separator, True)
-                PlateUserStrength = GetTextToCharNew(Text, Pos)
+                UsePlate = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+                PlateIndex = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+                PlatePositionOption = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+                PlateConnectOffset = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+                PlateUseUserStrength = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+                PlateUserStrength = UnitConversions.GetTextToCharNew(Text, Pos)
                 PlateLocation.X = AnchorX
                 PlateLocation.Y = AnchorZ
 
@@ -86,10 +86,10 @@ Partial Module SlopeStability2
             ' From 3.241 a stored plate location follows and replaces the anchor-based location
             ' set above.
             If Version >= 3.241 Then
-                PlateLocation.X = GetTextToCharNew(Text, Pos, Separator, True)
-                PlateLocation.Y = GetTextToCharNew(Text, Pos, Separator, True)
-                ConnectToFacing = GetTextToCharNew(Text, Pos, Separator, True)
-                FacingIndex = GetTextToCharNew(Text, Pos)
+                PlateLocation.X = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+                PlateLocation.Y = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+                ConnectToFacing = UnitConversions.GetTextToCharNew(Text, Pos, Separator, True)
+                FacingIndex = UnitConversions.GetTextToCharNew(Text, Pos)
             End If
 
         End Sub

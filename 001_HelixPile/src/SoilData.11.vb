@@ -4,7 +4,7 @@ Partial Public Class SoilData
     Private Sub TRC_Nspt_Scroll(sender As Object, e As System.EventArgs) Handles NsptTrackBar.Scroll
         Dim Index As Integer = LayerListBox.SelectedIndex + BinaryResources.GetInt(0)
 
-        Dim Unit As Integer = DesignSections(BinaryResources.GetInt(1)).ProjectInfo.UnitSystem
+        Dim Unit As Integer = CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.UnitSystem
         Dim RFR, RNspt, RNu, RSu, RE, RrEur, RC, Rgt As Double
 
         RFR = _layers(Index).FrictionAngle
@@ -18,28 +18,28 @@ Partial Public Class SoilData
         Rgt = _layers(Index).UnitWeightTotal
 
         If SoilTypeComboBox.SelectedIndex = 0 Then
-            If OptionCheckBox4.Checked Then RFR = Soil_EST_FR_Sand_Nspt(RNspt)
+            If OptionCheckBox4.Checked Then RFR = EarthPressure.Soil_EST_FR_Sand_Nspt(RNspt)
             RSu = BinaryResources.GetDouble(8)
-            If OptionCheckBox1.Checked Then RE = Soil_EST_E_RandolphNSPT(RNspt, RNu, Unit)
-            If OptionCheckBox5.Checked Then Rgt = Soil_EST_GT_Nspt(RNspt, BinaryResources.GetInt(1), Unit)
+            If OptionCheckBox1.Checked Then RE = EarthPressure.Soil_EST_E_RandolphNSPT(RNspt, RNu, Unit)
+            If OptionCheckBox5.Checked Then Rgt = EarthPressure.Soil_EST_GT_Nspt(RNspt, BinaryResources.GetInt(1), Unit)
             FrTrackBar.Value = RFR
             SuTrackBar.Value = RSu
         End If
 
         If SoilTypeComboBox.SelectedIndex = BinaryResources.GetInt(3) Then
-            If OptionCheckBox4.Checked Then RFR = Soil_EST_FR_Sand_Nspt(RNspt) * BinaryResources.GetDouble(251)
-            If OptionCheckBox3.Checked Then RC = Soil_EST_Su_Nspt(RNspt, Unit) * BinaryResources.GetDouble(1)
-            If OptionCheckBox1.Checked Then RE = Soil_EST_E_RandolphNSPT(RNspt, RNu, Unit)
-            If OptionCheckBox5.Checked Then Rgt = Soil_EST_GT_Nspt(RNspt, BinaryResources.GetInt(0), Unit)
+            If OptionCheckBox4.Checked Then RFR = EarthPressure.Soil_EST_FR_Sand_Nspt(RNspt) * BinaryResources.GetDouble(251)
+            If OptionCheckBox3.Checked Then RC = EarthPressure.Soil_EST_Su_Nspt(RNspt, Unit) * BinaryResources.GetDouble(1)
+            If OptionCheckBox1.Checked Then RE = EarthPressure.Soil_EST_E_RandolphNSPT(RNspt, RNu, Unit)
+            If OptionCheckBox5.Checked Then Rgt = EarthPressure.Soil_EST_GT_Nspt(RNspt, BinaryResources.GetInt(0), Unit)
             FrTrackBar.Value = RFR
             SuTrackBar.Value = BinaryResources.GetInt(1)
             CTrackBar.Value = RC
         End If
 
         If SoilTypeComboBox.SelectedIndex = BinaryResources.GetInt(0) Then
-            If OptionCheckBox2.Checked Then RSu = Soil_EST_Su_Nspt(RNspt, Unit)
-            If OptionCheckBox1.Checked Then RE = Soil_EST_E_RandolphNSPT(RNspt, RNu, Unit)
-            If OptionCheckBox5.Checked Then Rgt = Soil_EST_GT_Nspt(RNspt, BinaryResources.GetInt(3), Unit)
+            If OptionCheckBox2.Checked Then RSu = EarthPressure.Soil_EST_Su_Nspt(RNspt, Unit)
+            If OptionCheckBox1.Checked Then RE = EarthPressure.Soil_EST_E_RandolphNSPT(RNspt, RNu, Unit)
+            If OptionCheckBox5.Checked Then Rgt = EarthPressure.Soil_EST_GT_Nspt(RNspt, BinaryResources.GetInt(3), Unit)
             SuTrackBar.Value = RSu
         End If
 
@@ -92,7 +92,7 @@ Partial Public Class SoilData
         Dim b_Sc As Integer
         Dim Index As Integer
         Try
-            b_Sc = DesignSections(BinaryResources.GetInt(1)).ProjectInfo.UnitSystem
+            b_Sc = CountryLookup.DesignSections(BinaryResources.GetInt(1)).ProjectInfo.UnitSystem
             Select Case b_Sc - BinaryResources.GetInt(0)
                 Case 0
                     Donset = BinaryResources.GetDouble(9)
@@ -222,7 +222,7 @@ Partial Public Class SoilData
             If EstimateForm.Result Then
 
                 EstimatedFrcv = EstimateForm.FRcv
-                _layers(Index).PIindex = TEXT_ReturnParameterWhenDifferent(
+                _layers(Index).PIindex = UnitConversions.TEXT_ReturnParameterWhenDifferent(
                                        _layers(Index).PIindex, EstimateForm.PIindex, "SOIL_DATA.frm",
                                        "Estimated Value From CNTM_FRcv_Clay1_Click")
                 Recheck_SoilKlat(Index, _layers(Index).FrictionAngle, EstimatedFrcv, _layers(Index).FRpeak)
@@ -250,7 +250,7 @@ Partial Public Class SoilData
             Formula = "+@Sigma_v:=val(@fr,@Sv,@ns)"
             Dim Sigma_v As Double = KaInputText.Text
 
-            Dim z As Double = (EstimateFrictionFromSPT(Nspt, Sigma_v, Project3D.GeneralInfo, BinaryResources.GetInt(1) <> 0))
+            Dim z As Double = (EstimateFrictionFromSPT(Nspt, Sigma_v, CountryLookup.Project3D.GeneralInfo, BinaryResources.GetInt(1) <> 0))
             z = Math.Round(z, BinaryResources.GetInt(0))
 
 
@@ -306,7 +306,7 @@ Partial Public Class SoilData
             If BoltonForm.Result Then
                 DFR = BoltonForm.DFR
                 Value = BoltonForm.DR
-                DR = TEXT_ReturnParameterWhenDifferent(_layers(Y).DR, Value,
+                DR = UnitConversions.TEXT_ReturnParameterWhenDifferent(_layers(Y).DR, Value,
                                                       "SOIL_DATA.frm",
                                                       "DR estimated value  Then FRpeak")
 

@@ -101,7 +101,7 @@ Partial Public Class SoilData
             Dim Nvalue As Double = 96
             Dim AtmPr As Double = 101.325
             Dim Dp As Double = CType(QcBox.Text, Double)
-            Su = Math.Round(Soil_EST_Su_qCNK(qc, Nvalue, Dp), 2) * (AtmPr / CountryLookup.GeneralInfo().w)
+            Su = Math.Round(EarthPressure.Soil_EST_Su_qCNK(qc, Nvalue, Dp), 2) * (AtmPr / CountryLookup.GeneralInfo().w)
             Su = Math.Max(8, Su)
 
             Dim Index2 As Integer

@@ -103,7 +103,7 @@ Partial Public Class SoilData
         Try
             NSPT = NsptTextBox.Text
             bearTypeIndex = sender.index
-            PL = EstimatePLfromSPT(NSPT, Project3D.GeneralInfo.UnitSystem, bearTypeIndex)
+            PL = EarthPressure.EstimatePLfromSPT(NSPT, CountryLookup.Project3D.GeneralInfo.UnitSystem, bearTypeIndex)
             _layers(soilIndex).PL = Math.Round(PL, 2)
             PlTextBox.Text = _layers(soilIndex).PL
         Catch ex As Exception
@@ -210,7 +210,7 @@ Partial Public Class SoilData
         End If
         Dim k = MsgBox(msg, MsgBoxStyle.YesNo, ttl)
         If k = 6 Then
-            Call ResetCalculatedDesignSection(DesignSections)
+            Call ResetCalculatedDesignSection(MOD_3D_Project.DesignSections)
             Try
                 Call Global.EarthPressure.ResetSoilsToRankine(_layers)
             Catch ex As Exception

@@ -15,15 +15,15 @@ Partial Public Class SoilData
             If AutoCheckBox.Checked And temp = _layers(layerIndex).FR = 0 Then
                 _layers(layerIndex).FR = temp
                 If Not ButteeCheckBox.Checked Then
-                    AP = Rankine_Ka(temp)
-                    PP = Rankine_Kp(temp)
-                    CP = Rankine_Ka(_layers(layerIndex).FRcv)
-                    CP = Rankine_Kp(_layers(layerIndex).FRcv)
+                    AP = EarthPressure.Rankine_Ka(temp)
+                    PP = EarthPressure.Rankine_Kp(temp)
+                    CP = EarthPressure.Rankine_Ka(_layers(layerIndex).FRcv)
+                    CP = EarthPressure.Rankine_Kp(_layers(layerIndex).FRcv)
                 Else
-                    AP = Rankine_Ka(temp)
-                    PP = Kp_ButteeTable(0, 0, temp, False, True)
-                    CP = Rankine_Ka(_layers(layerIndex).FRcv)
-                    CP = Kp_ButteeTable(0, 0, _layers(layerIndex).FRcv, False, True)
+                    AP = EarthPressure.Rankine_Ka(temp)
+                    PP = EarthPressure.Kp_ButteeTable(0, 0, temp, False, True)
+                    CP = EarthPressure.Rankine_Ka(_layers(layerIndex).FRcv)
+                    CP = EarthPressure.Kp_ButteeTable(0, 0, _layers(layerIndex).FRcv, False, True)
                 End If
                 _layers(layerIndex).KaP = Math.Round(AP, 3)
                 _layers(layerIndex).KpP = Math.Round(PP, 3)
@@ -59,11 +59,11 @@ Partial Public Class SoilData
                 End If
                 If Not oldFRcv = FRcv Then
                     If Not ButteeCheckBox.Checked Then
-                        CP = Rankine_Ka(FRcv)
-                        AP = Rankine_Kp(FRcv)
+                        CP = EarthPressure.Rankine_Ka(FRcv)
+                        AP = EarthPressure.Rankine_Kp(FRcv)
                     Else
-                        CP = Rankine_Ka(FRcv)
-                        AP = Kp_ButteeTable(0, 0, FRcv, False, True)
+                        CP = EarthPressure.Rankine_Ka(FRcv)
+                        AP = EarthPressure.Kp_ButteeTable(0, 0, FRcv, False, True)
                     End If
                     _layers(layerIndex).KaCV = Math.Round(CP, 3)
                     _layers(layerIndex).KpCV = Math.Round(AP, 3)
@@ -71,11 +71,11 @@ Partial Public Class SoilData
                 End If
                 If Not oldFRpeak = FRpeak Then
                     If Not ButteeCheckBox.Checked Then
-                        CP = Rankine_Ka(FRpeak)
-                        AP = Rankine_Kp(FRpeak)
+                        CP = EarthPressure.Rankine_Ka(FRpeak)
+                        AP = EarthPressure.Rankine_Kp(FRpeak)
                     Else
-                        CP = Rankine_Ka(FRpeak)
-                        AP = Kp_ButteeTable(0, 0, FRpeak, False, True)
+                        CP = EarthPressure.Rankine_Ka(FRpeak)
+                        AP = EarthPressure.Kp_ButteeTable(0, 0, FRpeak, False, True)
                     End If
                     _layers(layerIndex).KaP = Math.Round(CP, 3)
                     _layers(layerIndex).KpP = Math.Round(AP, 3)
@@ -153,7 +153,7 @@ Partial Public Class SoilData
             If strCellLabel = MH10 Or strCellLabel = MH20 Then
                 e.Text = MH20
             Else
-                ValidateNumber(e)
+                UnitConversions.ValidateNumber(e)
                 Dim fr As Double = DefaultValueText.Text
                 If e.Text < 0 Then
                     Throw New System.Exception("The value should be equal 0 or higher.")
@@ -202,7 +202,7 @@ Partial Public Class SoilData
             If strCellLabel = MH10 Or strCellLabel = MH20 Then
                 e.Text = MH20
             Else
-                ValidateNumber(e)
+                UnitConversions.ValidateNumber(e)
                 Dim fr As Double = DefaultValueText.Text
                 If e.Text < 0 Then
                     Throw New System.Exception("The value should be equal 0 or higher.")
@@ -232,7 +232,7 @@ Partial Public Class SoilData
         DepthTrackBar.Text = _layers(layerIndex).gt
         ''Groundwater
         Try
-            WaterDepthText.Text = Math.Round((_layers(layerIndex).gt - DesignSections(SelectedLoadCase).Water().g), 3)
+            WaterDepthText.Text = Math.Round((_layers(layerIndex).gt - CountryLookup.DesignSections(SelectedLoadCase).Water().g), 3)
         Catch ex As Exception
 
         End Try
@@ -242,26 +242,26 @@ Partial Public Class SoilData
         Try
             '' Checking validation
             Dim e = CObj(sender)
-            ValidatePositiveNumber(e)
+            UnitConversions.ValidatePositiveNumber(e)
             Dim soilLy As Double = e.Text                                   'Soil Layer
             Dim naturalSoilLy As Double = 22000         'N/m3
             If SoilTypeComboBox.SelectedIndex = 5 Then
                 naturalSoilLy = 1604
-                If GeneralInfo().UnitSystem >= 2 Then
+                If MOD_3D_Project.GeneralInfo().UnitSystem >= 2 Then
                     naturalSoilLy = 1048
-                    naturalSoilLy = Math.Round((naturalSoilLy * MaterialTable(1).g) / MaterialTable(GeneralInfo().UnitSystem - 1).g, 1)
+                    naturalSoilLy = Math.Round((naturalSoilLy * MaterialTable(1).g) / MaterialTable(MOD_3D_Project.GeneralInfo().UnitSystem - 1).g, 1)
                 End If
             Else
-                If GeneralInfo().UnitSystem >= 2 Then
+                If MOD_3D_Project.GeneralInfo().UnitSystem >= 2 Then
                     naturalSoilLy = 113
-                    naturalSoilLy = Math.Round((naturalSoilLy * MaterialTable(1).g) / MaterialTable(GeneralInfo().UnitSystem - 1).g, 1)
+                    naturalSoilLy = Math.Round((naturalSoilLy * MaterialTable(1).g) / MaterialTable(MOD_3D_Project.GeneralInfo().UnitSystem - 1).g, 1)
                 End If
             End If
             If soilLy > naturalSoilLy Then
-                Dim str As String = Netgiatritronglonhon & " (" & CStr(naturalSoilLy) & " " & GeneralInfo().e & ")"
+                Dim str As String = Netgiatritronglonhon & " (" & CStr(naturalSoilLy) & " " & MOD_3D_Project.GeneralInfo().e & ")"
                 Dim message_box_title As String = "Warning"
-                If StageCount = 1 Then
-                    str = Netgiatritrenphamvidam & " (" & CStr(naturalSoilLy) & " " & GeneralInfo().e & ")"
+                If UnitConversions.StageCount = 1 Then
+                    str = Netgiatritrenphamvidam & " (" & CStr(naturalSoilLy) & " " & MOD_3D_Project.GeneralInfo().e & ")"
                     message_box_title = AppTitle & " - Warning"
                 End If
                 Dim answer = MsgBox(str, 4, message_box_title)
@@ -289,7 +289,7 @@ Partial Public Class SoilData
                 GtTextBox.Text = _layers(layerIndex).gd
                 DepthTrackBar.Text = _layers(layerIndex).gt
                 Try
-                    WaterDepthText.Text = Math.Round((_layers(layerIndex).gt - DesignSections(SelectedLoadCase).Water().g), 3)
+                    WaterDepthText.Text = Math.Round((_layers(layerIndex).gt - CountryLookup.DesignSections(SelectedLoadCase).Water().g), 3)
                 Catch ex As Exception
 
                 End Try

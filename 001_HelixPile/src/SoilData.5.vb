@@ -3,33 +3,33 @@ Partial Public Class SoilData
 
     Private Sub TXTgd_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTgd.Validating
         Try
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
 
             Dim temp = CDbl(sender.Text)
             Dim tempgd = 2717
 
             If SoilTypeComboBox.SelectedIndex <> 16 Then
-                If GeneralInfo.UnitSystem >= 3 Then
+                If MOD_3D_Project.GeneralInfo.UnitSystem >= 3 Then
                     tempgd = 113
-                    tempgd = Math.Round(tempgd * MaterialTable(0).Factor / MaterialTable(GeneralInfo.UnitSystem - 0).Factor)
+                    tempgd = Math.Round(tempgd * MaterialTable(0).Factor / MaterialTable(MOD_3D_Project.GeneralInfo.UnitSystem - 0).Factor)
                 End If
             Else
                 tempgd = 1604
-                If GeneralInfo.UnitSystem >= 3 Then
+                If MOD_3D_Project.GeneralInfo.UnitSystem >= 3 Then
                     tempgd = 1048
-                    tempgd = Math.Round(tempgd * MaterialTable(0).Factor / MaterialTable(GeneralInfo.UnitSystem - 0).Factor)
+                    tempgd = Math.Round(tempgd * MaterialTable(0).Factor / MaterialTable(MOD_3D_Project.GeneralInfo.UnitSystem - 0).Factor)
                 End If
             End If
 
 
             If temp > tempgd Then
                 Dim msg As String = "Ðá quá mềm" & vbCr & _
-                        vbCr & "Mô đun biến dạng khối đá vôi đặc" & tempgd & vbCr & " " & GeneralInfo.Es & ": Mô đun biến dạng đá nguyên dạng" & vbCr & _
+                        vbCr & "Mô đun biến dạng khối đá vôi đặc" & tempgd & vbCr & " " & MOD_3D_Project.GeneralInfo.Es & ": Mô đun biến dạng đá nguyên dạng" & vbCr & _
                         vbCr & "Bạn có muốn thay đổi mô đun biến dạng hiện tại không?"
                 Dim Title As String = "Chào anh/chị"
-                If StageCount = 0 Then
+                If UnitConversions.StageCount = 0 Then
                     msg = "Too soft rock" & vbCr & _
-                        vbCr & "Intact rock modulus " & tempgd & vbCr & " " & GeneralInfo.Es & ": Deformation modulus of rock intact" & vbCr & _
+                        vbCr & "Intact rock modulus " & tempgd & vbCr & " " & MOD_3D_Project.GeneralInfo.Es & ": Deformation modulus of rock intact" & vbCr & _
                         vbCr & "Do you want change deformative modulus" & vbCr
                     Title = AppTitle & vbCr & vbCr & "Đá vôi hay bazan"
                 End If
@@ -56,7 +56,7 @@ Partial Public Class SoilData
 
     Private Sub TXT_kx_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTkx.Validating
         Try
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
 
             'Kieu gia tri duong
         Catch ex As Exception
@@ -76,7 +76,7 @@ Partial Public Class SoilData
 
     Private Sub TXT_ky_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTky.Validating
         Try
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             'Kieu gia tri duong
         Catch ex As Exception
             e.Cancel = True
@@ -93,7 +93,7 @@ Partial Public Class SoilData
 
     Private Sub TXT_Eload_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTEload.Validating
         Try
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             'Kieu gia tri duong
         Catch ex As Exception
             e.Cancel = True
@@ -110,7 +110,7 @@ Partial Public Class SoilData
 
     Private Sub TXT_Eur_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTEu.Validating, TXTrEur.Validating
         Try
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             'Kieu gia tri duong
         Catch ex As Exception
             e.Cancel = True
@@ -127,7 +127,7 @@ Partial Public Class SoilData
     Private Sub TXT_eRF_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ErfTextBox.Validating
         'Kieu gia tri duong
         Try
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             If sender.text < 9 Then
                 Throw New Exception("Hệ số an toàn ổn định thành tầng < 9")
             End If
@@ -147,7 +147,7 @@ Partial Public Class SoilData
     Private Sub TXT_RF_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTRF.Validating
         'Kieu gia tri duong
         Try
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             If sender.text > 9 Then
                 Throw New Exception("Hệ số an toàn ổn định trượt > 9")
             End If
@@ -178,7 +178,7 @@ Partial Public Class SoilData
     End Sub
     Private Sub TXT_Eoed_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTEoed.Validating
         Try
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             'Kieu gia tri duong
         Catch ex As Exception
             e.Cancel = True
@@ -196,14 +196,14 @@ Partial Public Class SoilData
 
     Private Sub TXT_v_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTv.Validating
         Try
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
             Dim tempv = CDbl(sender.text)
             Dim min1 = 0.17
             Dim min2 = 0.286
             If tempv > min1 Then
                 Dim msg As String = "IGN 73-2012 Hệ số poission không lớn quá " & min1 & ". Anh có muốn sửa lại không?"
                 Dim Title As String = "Không hợp lệ hệ số poission"
-                If StageCount = 0 Then
+                If UnitConversions.StageCount = 0 Then
                     msg = msg.Replace("IGN 73-2012 Hệ số poission không lớn quá ", "IGN 73-2012 Not too large poission ration than ").Replace(". Anh có muốn sửa lại không?", ". Do you want to correct again?")
                     Title = Title.Replace("Không hợp lệ", "Invalid")
                 End If
@@ -216,7 +216,7 @@ Partial Public Class SoilData
             If tempv < min2 Then
                 Dim msg As String = "IGN 73-2012 Hệ số poission không nhỏ quá " & min2 & ". Anh có muốn sửa lại không?"
                 Dim Title As String = "Không hợp lệ hệ số poission"
-                If StageCount = 0 Then
+                If UnitConversions.StageCount = 0 Then
                     msg = msg.Replace("IGN 73-2012 Hệ số poission không nhỏ quá ", "IGN 73-2012 Not too small poission ration than ").Replace(". Anh có muốn sửa lại không?", ". Do you want to correct again?")
                     Title = Title.Replace("Không hợp lệ", "Invalid")
                 End If
@@ -235,21 +235,21 @@ Partial Public Class SoilData
         Dim Str = CStr(sender.Text)
         Dim NL As Integer
         NL = LayerListBox.SelectedIndex + 1 - 1
-        GetTextBox(sender, 8, False, _layers(NL).REC, False)
+        UnitConversions.GetTextBox(sender, 8, False, _layers(NL).REC, False)
     End Sub
     Private Sub TXT_RockQT_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTRockQT.Validated
         InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
         Dim Str = CStr(sender.Text)
         Dim NL As Integer
         NL = LayerListBox.SelectedIndex + 1 - 1
-        GetTextBox(sender, 8, False, _layers(NL).RockQt, False)
+        UnitConversions.GetTextBox(sender, 8, False, _layers(NL).RockQt, False)
     End Sub
     Private Sub TXT_MC_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTMC.Validated
         InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
         Dim Str = CStr(sender.Text)
         Dim NL As Integer
         NL = LayerListBox.SelectedIndex + 1 - 1
-        GetTextBox(sender, 8, False, _layers(NL).MC, False)
+        UnitConversions.GetTextBox(sender, 8, False, _layers(NL).MC, False)
     End Sub
     Private Sub TXT_vur_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTvur.Validated
         InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
@@ -260,7 +260,7 @@ Partial Public Class SoilData
     End Sub
     Private Sub TXT_vur_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTvur.Validating
         Try
-            ValidatePositiveNumber(sender)
+            UnitConversions.ValidatePositiveNumber(sender)
         Catch ex As Exception
             e.Cancel = True
             Me.InputErrors.SetError(sender, ex.Message)

@@ -13,7 +13,7 @@ Partial Public Class SoilData
 
 	Private Sub TXT_m_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles MExponentTextBox.Validating
 		Try
-			ValidatePositiveNumber(a)
+			UnitConversions.ValidatePositiveNumber(a)
 			Dim inputValue As Double = CDbl(a.Value)
 			Dim maxValue As Double = BinaryResources.GetDouble(9)
 			Dim minValue As Double = BinaryResources.GetDouble(82)
@@ -42,7 +42,7 @@ Partial Public Class SoilData
 	End Sub
 	Private Sub TXT_Cc_Validating(a As Object, b As System.ComponentModel.CancelEventArgs)
 		Try
-			ValidatePositiveNumber(a)
+			UnitConversions.ValidatePositiveNumber(a)
 		Catch ex As Exception
 			b.Cancel = True
 			InputErrors.SetError(a, ex.Message)
@@ -57,7 +57,7 @@ Partial Public Class SoilData
 	End Sub
 	Private Sub TXT_Cr_Validating(a As Object, b As System.ComponentModel.CancelEventArgs)
 		Try
-			ValidatePositiveNumber(a)
+			UnitConversions.ValidatePositiveNumber(a)
 		Catch ex As Exception
 			b.Cancel = True
 			InputErrors.SetError(a, ex.Message)
@@ -72,7 +72,7 @@ Partial Public Class SoilData
 	End Sub
 	Private Sub TXT_Cv_Validating(a As Object, b As System.ComponentModel.CancelEventArgs)
 		Try
-			ValidatePositiveNumber(a)
+			UnitConversions.ValidatePositiveNumber(a)
 		Catch ex As Exception
 			b.Cancel = True
 			InputErrors.SetError(a, ex.Message)
@@ -87,7 +87,7 @@ Partial Public Class SoilData
 	End Sub
 	Private Sub TXT_Ch_Validating(a As Object, b As System.ComponentModel.CancelEventArgs)
 		Try
-			ValidatePositiveNumber(a)
+			UnitConversions.ValidatePositiveNumber(a)
 		Catch ex As Exception
 			b.Cancel = True
 			InputErrors.SetError(a, ex.Message)
@@ -102,7 +102,7 @@ Partial Public Class SoilData
 	End Sub
 	Private Sub TXT_Pref_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles PrefTextBox.Validating
 		Try
-			ValidatePositiveNumber(a)
+			UnitConversions.ValidatePositiveNumber(a)
 		Catch ex As Exception
 			b.Cancel = True
 			InputErrors.SetError(a, ex.Message)
@@ -117,7 +117,7 @@ Partial Public Class SoilData
 	End Sub
 	Private Sub TXT_Kreese_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles KReeseTextBox.Validating
 		Try
-			ValidatePositiveNumber(a)
+			UnitConversions.ValidatePositiveNumber(a)
 		Catch ex As Exception
 			b.Cancel = True
 			InputErrors.SetError(a, ex.Message)
@@ -132,7 +132,7 @@ Partial Public Class SoilData
 	End Sub
 	Private Sub TXT_e50_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles RockQuTextBox.Validating, E50TextBox.Validating
 		Try
-			ValidatePositiveNumber(a)
+			UnitConversions.ValidatePositiveNumber(a)
 		Catch ex As Exception
 			b.Cancel = True
 			InputErrors.SetError(a, ex.Message)
@@ -192,7 +192,7 @@ Partial Public Class SoilData
 
 	Private Sub TXT_f_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles FTextBox.Validating, KurTextBox.Validating, KsNailsTextBox.Validating
 		Try
-			ValidatePositiveNumber(a)
+			UnitConversions.ValidatePositiveNumber(a)
 		Catch ex As Exception
 			b.Cancel = True
 			InputErrors.SetError(a, ex.Message)

@@ -269,7 +269,7 @@ skip:
     Private Function getSoils(ByRef project As ProjectModel) As List(Of EarthPressure.SoilLayer2)
         Dim sec = project.DesignSections(UnitConversions.SelectedLoadCase)
         Dim bor = project.Borings(sec.BoringIndex)
-        Dim s As New List(Of SoilLayer2)
+        Dim s As New List(Of EarthPressure.SoilLayer2)
         For I = 0 To bor.Layers.Count - 1
             s.Add(project.Sleeves(bor.Layers(I).a))
         Next
@@ -1536,7 +1536,7 @@ skip:
                 If s.Description.ToLower = "cohesive" Or s.Description = "" Then
                     Dim SU As Double
                     If Double.TryParse(s.SoilTrain_out.SU, SU) Then
-                        Dim ret = SoilLayer2.ReturnStandardClayDescriptionFromSu(SU, 2)
+                        Dim ret = EarthPressure.SoilLayer2.ReturnStandardClayDescriptionFromSu(SU, 2)
                         s.Description = ret
                     End If
                 End If
@@ -1547,7 +1547,7 @@ skip:
                     Dim phi As Double = 0.0
                     Double.TryParse(s.SoilTrain_out.Cohesion, cohs)
                     If Double.TryParse(s.SoilTrain_out.Phi, phi) Then
-                        Dim ret = SoilLayer2.ReturnStandardSandDescriptionFromFrictionAngle(phi, cohs, 1)
+                        Dim ret = EarthPressure.SoilLayer2.ReturnStandardSandDescriptionFromFrictionAngle(phi, cohs, 1)
                         s.Description = ret
                     End If
                 End If
@@ -1558,7 +1558,7 @@ skip:
                     Dim phi As Double = 0.0
                     Double.TryParse(s.SoilTrain_out.Cohesion, cohs)
                     If Double.TryParse(s.SoilTrain_out.Phi, phi) Then
-                        Dim ret = SoilLayer2.ReturnStandardSiltDescriptionFromFrictionAngle(phi, cohs, 1)
+                        Dim ret = EarthPressure.SoilLayer2.ReturnStandardSiltDescriptionFromFrictionAngle(phi, cohs, 1)
                         s.Description = ret
                     End If
                 End If
@@ -1569,7 +1569,7 @@ skip:
                     Dim phi As Double = 0.0
                     Double.TryParse(s.SoilTrain_out.Cohesion, cohs)
                     If Double.TryParse(s.SoilTrain_out.Phi, phi) Then
-                        Dim ret = SoilLayer2.ReturnStandardGravelDescriptionFromFrictionAngle(phi, cohs, 1)
+                        Dim ret = EarthPressure.SoilLayer2.ReturnStandardGravelDescriptionFromFrictionAngle(phi, cohs, 1)
                         s.Description = ret
 
                     End If

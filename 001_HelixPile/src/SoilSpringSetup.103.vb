@@ -212,7 +212,7 @@ RightWall:
             If a0 = 1 Then trcT.X = B1.RightSurface(0).X
 
             Dim WaterIndex As Integer
-            trcT.WaterEL = Water_EL(i, trcT.X, FD, WaterIndex, FD.Walls(0).S(i))
+            trcT.WaterEL = FlowBoundaryHelpers.Water_EL(i, trcT.X, FD, WaterIndex, FD.Walls(0).S(i))
             Dim bet = Math.Min(LimitEtop, B1.WallTopActive)
             Dim HW = bet - B1.WallBottomActive
             Dim hw2 = bet - Math.Min(B1.LeftSurface(B1.LeftSurface.GetUpperBound(0)).Y, B1.RightSurface(0).Y)

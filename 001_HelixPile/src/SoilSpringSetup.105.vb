@@ -169,8 +169,8 @@ Partial Friend Module SoilSpringSetup
 
                 End If
 
-                REDIM_Support_Results(section.GetNumberOfStages(), section.Supports2, GetInt(1) <> 0, project.Slabs, project.GeneralInfo)
-                CheckAnalysisStabilityWarning502()
+                SoilReinforcement.REDIM_Support_Results(section.GetNumberOfStages(), section.Supports2, GetInt(1) <> 0, project.Slabs, project.GeneralInfo)
+                UnitConversions.CheckAnalysisStabilityWarning502()
 
                 If section.UseSprings Then
 
@@ -365,7 +365,7 @@ Jump1941:
                                 End Try
 
                                 If section.STAT_Use And If(firstPass, 1, 0) = GetInt(1) Then
-                                    SOIL_AllSoilsStatistical(project.SupplementaryMaterials, soilLayers, GetInt(1))
+                                    EarthPressure.SOIL_AllSoilsStatistical(project.SupplementaryMaterials, soilLayers, GetInt(1))
                                 End If
 
                                 If firstPass Then
@@ -445,7 +445,7 @@ Jump1941:
                                 Next
 
                                 Try
-                                    Set_GroundWaterEL(section.Walls(GetInt(1)).GroundWater, GetInt(0), section.Nstages, section, GetInt(1))
+                                    FlowBoundaryHelpers.Set_GroundWaterEL(section.Walls(GetInt(1)).GroundWater, GetInt(0), section.Nstages, section, GetInt(1))
                                 Catch ex As Exception
                                 End Try
 
@@ -500,7 +500,7 @@ FEM_GroundFLow:
 
                                 End Try
 
-                                REDIM_Support_Results(section.GetNumberOfStages(), section.Supports2, GetInt(0) <> 0, project.Slabs, project.GeneralInfo)
+                                SoilReinforcement.REDIM_Support_Results(section.GetNumberOfStages(), section.Supports2, GetInt(0) <> 0, project.Slabs, project.GeneralInfo)
 
                                 Check_Support_WallIndexes(section.Supports2, section.GetNumberOfWalls())
 

@@ -13,7 +13,7 @@ Partial Module SoilSpringSetup
             Dim TotBoring_Up As Integer = stages.Count - 1
             Dim LeftLevel As Double
             Dim RightLevel As Double
-            Dim LeftRight_LoType As New Boring(False, False)
+            Dim LeftRight_LoType As New BoringHelpers.Boring(False, False)
 
             Dim Side As Integer
             ' Side counts stages, not wall sides. It is passed as the stage index.
@@ -125,7 +125,7 @@ Partial Module SoilSpringSetup
             Dim RightLevel As Double
 
             'LEFT SIDE
-            Dim FreeFieldBoring As New Boring(False, False)
+            Dim FreeFieldBoring As New BoringHelpers.Boring(False, False)
             sourceBoring.CopyTo(FreeFieldBoring, False, False)
 
             'set equivalent boring for free-field reduction
@@ -241,7 +241,7 @@ Partial Module SoilSpringSetup
             Dim RightLevel As Double
 
             'LEFT SIDE
-            Dim FreeFieldBoring As New Boring(False, False)
+            Dim FreeFieldBoring As New BoringHelpers.Boring(False, False)
             sourceBoring.CopyTo(FreeFieldBoring, False, False)
 
             'set equivalent boring for free-field reduction
@@ -250,7 +250,7 @@ Partial Module SoilSpringSetup
 
             Dim TotBoring_Up As Integer = stages.Count - 1
 
-            Dim MyOriginalPair As New Boring(False, False)
+            Dim MyOriginalPair As New BoringHelpers.Boring(False, False)
 
             'SAME AS BEFORE BUT WITH NEW LEFTZONEADJUSTION
             section.SurfaceLines(0).GenerateEquivalentBoringAtX(0, solver.RES.x, section, MyOriginalPair, soilLayers, project)

@@ -542,13 +542,13 @@ Partial Module SoilSpringSetup
         Dim Nwk2 As Double
         Dim Tempfr As Double
         Dim TempCo As Double
-        Dim MySoil As SoilLayer2
+        Dim MySoil As EarthPressure.SoilLayer2
         Dim FrictRef2 As FractionBuilder
 
         ' Friction is replaced only when the user codes ask for more SPT entries than the first
         ' resource value. Otherwise VoidRatio keeps the value set from the layer table.
         If UseUserInputCodes.SptCount > BinaryResources.GetInt(1) Then
-            MySoil = New SoilLayer2(BinaryResources.GetInt(1) <> 0)
+            MySoil = New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
             MySoil.SoilType = MySoilSpring.SoilType(NwkInd)
             MySoil.FrictionAngle = MySoilSpring.VoidRatio(NwkInd)
 
@@ -561,7 +561,7 @@ Partial Module SoilSpringSetup
         ' This runs after the friction update because that update can change VoidRatio. It picks
         ' springs whose VoidRatio equals the value the undrained cases store.
         If UseUserInputCodes.IsSaturated AndAlso MySoilSpring.SoilType(NwkInd) = BinaryResources.GetInt(0) AndAlso MySoilSpring.VoidRatio(NwkInd) = BinaryResources.GetDouble(8) Then
-            Dim MySoilUn As New SoilLayer2(BinaryResources.GetInt(1) <> 0)
+            Dim MySoilUn As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
             MySoilUn.SoilType = MySoilSpring.SoilType(NwkInd)
             MySoilUn.FrictionAngle = MySoilSpring.VoidRatio(NwkInd)
             MySoilUn.Cohesion = MySoilSpring.Cohesion(NwkInd)
@@ -572,7 +572,7 @@ Partial Module SoilSpringSetup
         ' OCR and Ko come last, so Ko uses the friction angle left by the steps above.
         If UseUserInputCodes.IsCohesive AndAlso (MySoilSpring.SoilType(NwkInd) = BinaryResources.GetInt(1) Or MySoilSpring.SoilType(NwkInd) = BinaryResources.GetInt(2) Or MySoilSpring.SoilType(NwkInd) = BinaryResources.GetInt(3)) Then
 
-            Dim MySoilUn As New SoilLayer2(BinaryResources.GetInt(1) <> 0)
+            Dim MySoilUn As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
             MySoilUn.SoilType = MySoilSpring.SoilType(NwkInd)
             MySoilUn.FrictionAngle = MySoilSpring.VoidRatio(NwkInd)
             MySoilUn.Cohesion = MySoilSpring.Cohesion(NwkInd)

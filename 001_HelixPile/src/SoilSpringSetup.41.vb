@@ -15,7 +15,7 @@ Partial Module SoilSpringSetup
                                            ByRef BasePro As StageSettings)
 
         Dim depth As Double, YZZ As Integer
-        Dim soildat As SoilLayer2
+        Dim soildat As EarthPressure.SoilLayer2
 
 
         depth = Z - YSurface
@@ -25,7 +25,7 @@ Partial Module SoilSpringSetup
         If YZZ < 0 Then Exit Sub
         If cptprofile.LogPoints(YZZ).SBTn < 1 Then Exit Sub
 
-        soildat = New SoilLayer2(False)
+        soildat = New EarthPressure.SoilLayer2(False)
         Soils_i(SoilSpringProperites_i.SoilIndex(cptprofile_top)).CopyTo(soildat, False, False)
 
         soildat.FrictionAngle = SoilSpringProperites_i.VoidRatio(cptprofile_top)

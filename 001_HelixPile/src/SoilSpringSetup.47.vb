@@ -230,7 +230,7 @@ Partial Module SoilSpringSetup
 
             ' A fresh stage whose surface is a two-point horizontal line at GroundElev. SVE then
             ' sees level ground at the wall rather than the real slope.
-            LevelStage.LeftSurface = New DataPoint(BinaryResources.GetInt(3) - 1) {}
+            LevelStage.LeftSurface = New GraphDrawing2.DataPoint(BinaryResources.GetInt(3) - 1) {}
             LevelStage.LeftSurface(BinaryResources.GetInt(1)).X = Stage.LeftSurface(BinaryResources.GetInt(1)).X
             LevelStage.LeftSurface(BinaryResources.GetInt(1)).Y = GroundElev
             LevelStage.LeftSurface(BinaryResources.GetInt(0)).X = Stage.LeftSurface(Stage.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X
@@ -302,7 +302,7 @@ Partial Module SoilSpringSetup
                                                  Section, LevelFactor1, LevelFactor2, RetWall, WaterElevRight, Bore, Soils, Code, EH4c, Stage, Project)
             End If
 
-            LevelStage.RightSurface = New DataPoint(BinaryResources.GetInt(3) - 1) {}
+            LevelStage.RightSurface = New GraphDrawing2.DataPoint(BinaryResources.GetInt(3) - 1) {}
             LevelStage.RightSurface(BinaryResources.GetInt(1)).X = Stage.RightSurface(BinaryResources.GetInt(1)).X
             LevelStage.RightSurface(BinaryResources.GetInt(1)).Y = GroundElev
             LevelStage.RightSurface(BinaryResources.GetInt(0)).X = Stage.RightSurface(Stage.RightSurface.GetUpperBound(BinaryResources.GetInt(1))).X

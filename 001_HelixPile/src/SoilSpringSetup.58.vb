@@ -56,7 +56,7 @@ Partial Module SoilSpringSetup
             Dim surfaceU(nSlices) As Double
             Dim verticalStress(nSlices) As Double
             Dim loadA(nSlices) As Double
-            Dim soils(nSlices) As SoilLayer2
+            Dim soils(nSlices) As EarthPressure.SoilLayer2
             Dim isRock(nSlices) As Boolean
             ' Point arrays run from 0 to nSlices. Segment arrays are one shorter and hold the
             ' values between point idx and point idx - GetInt(0).

@@ -17,14 +17,14 @@ Public Class SoilStratigraphy3DFEM
 
     Public Sub load()
         If Me.StratigraphyType = StratigraphyType_MultiBorings Then
-            GEOmodel = New geologicalModel3D(Project3D, Project3D.Borings, Project3D.Stratigraphy.ExtrapolationType, Project3D.Stratigraphy.RestructureType)
-            Project3D.Stratigraphy.GEOmodel.CreateVolumes()
+            GEOmodel = New geologicalModel3D(MOD_3D_Project.Project3D, MOD_3D_Project.Project3D.Borings, MOD_3D_Project.Project3D.Stratigraphy.ExtrapolationType, MOD_3D_Project.Project3D.Stratigraphy.RestructureType)
+            MOD_3D_Project.Project3D.Stratigraphy.GEOmodel.CreateVolumes()
         End If
     End Sub
 
 
     Public Sub AdjustBoringToMax()
-        BoringIndex = Math.Min(BoringIndex, Project3D.Borings.Count - 1)
+        BoringIndex = Math.Min(BoringIndex, MOD_3D_Project.Project3D.Borings.Count - 1)
     End Sub
 
 

@@ -129,7 +129,7 @@ Friend Module SoilStressUpdater
             Dim soilIndex As Integer = expr.Return_UserCodeIndex
             SoilCodeDefaults.Reset_SoilCode(UserCodeSoil)
             expr.Return_TempUserCode(UserCode, soilIndex, UserCodeSoil)
-            Dim SoilCol As New Boring(CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)))
+            Dim SoilCol As New BoringHelpers.Boring(CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)))
             SoilCol = expr.BoringAtX(x, UserCode, ELs)
             Dim tempSet As New PYCurve
             Dim foundPointLoads_base As List(Of PointLoad) = New List(Of PointLoad)
@@ -203,9 +203,9 @@ Friend Module SoilStressUpdater
             Dim soilIndex As Integer = expr.Return_UserCodeIndex()
             SoilCodeDefaults.Reset_SoilCode(UserCodeSoil)
             expr.Return_TempUserCode(UserCode, soilIndex, UserCodeSoil)
-            Dim SoilCol As New Boring(CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)))
+            Dim SoilCol As New BoringHelpers.Boring(CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)))
             SoilCol = expr.BoringAtX(x, UserCode, ELs)
-            Dim tempSoil As SoilLayer2 = UnitConversions.SoilAt_XYZ(UserCode, x, base.BaseElevation, expr, SoilCol, ELs, UserCodeSoil, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CountryLookup.Project3D)
+            Dim tempSoil As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ(UserCode, x, base.BaseElevation, expr, SoilCol, ELs, UserCodeSoil, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), CountryLookup.Project3D)
             SetLateralK = BinaryResources.GetDouble(487) * (BinaryResources.GetDouble(9) - tempSoil.PoissonRatio) * tempSoil.ElasticModulus / BinaryResources.GetDouble(11) / (BinaryResources.GetDouble(9) + tempSoil.PoissonRatio) / (BinaryResources.GetDouble(94) - BinaryResources.GetDouble(93) * tempSoil.PoissonRatio)
         End Function
 
@@ -466,7 +466,7 @@ Friend Module SoilStressUpdater
                     ' assignment.
                     SetSoilColE(TempCol, ELs(TempCol.LayerIndex), TempCol.EffectiveStress)
                     If TempCol.EffectiveStress > BinaryResources.GetDouble(8) Then TempCol.OCR = TempCol.MaxStress / TempCol.EffectiveStress
-                    Dim SoilatSoilCol As SoilLayer2 = UnitConversions.SoilAt_Stage(expr.Stages(UserCode), SoilCol, TempNA, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(1)), ELs(TempCol.LayerIndex))
+                    Dim SoilatSoilCol As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_Stage(expr.Stages(UserCode), SoilCol, TempNA, CBool(BinaryResources.GetInt(0)), CBool(BinaryResources.GetInt(1)), ELs(TempCol.LayerIndex))
                     TempCol.FrictionAngle = SoilatSoilCol.FrictionAngle
                     ' This field carries the layer cohesion times ProjectInfo.Offset.
                     ' FindFailurePt and FailurePlaneStress use it as the cohesion term.
@@ -910,7 +910,7 @@ Friend Module SoilStressUpdater
         ''' the failure stress at PStress.
         ''' </summary>
         Public Function FindFailurePt(ByRef SoilCol As SoilElement, ByRef UseAbsvalueofL As Boolean) As GraphDrawing2.DataPoint
-            Dim tempPFR As DataPoint
+            Dim tempPFR As GraphDrawing2.DataPoint
             Dim BasicPFR As Double
             ' Exact equality avoids dividing by zero in the slope below.
             If SoilCol.PStress = SoilCol.MeanStress Then

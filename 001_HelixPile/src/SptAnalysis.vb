@@ -461,7 +461,7 @@ Friend Module SptAnalysis
             Dim pressures(count) As Double
             Dim stepLength As Double = length / divisions
             Dim startDepth As Double = boringData.EL(BinaryResources.GetInt(0)) - elevation
-            Dim soil As New SoilLayer2(BinaryResources.GetInt(1) <> 0)
+            Dim soil As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
             Dim sumModulus As Double
             Dim sumShearModulus As Double
             Dim sumEurRatio As Double
@@ -852,12 +852,12 @@ Friend Module SptAnalysis
             Dim maxima(lastSoil) As Double
             GeometryHelpers.ArraySetVal(minima, BinaryResources.GetDouble(3))
             GeometryHelpers.ArraySetVal(maxima, BinaryResources.GetDouble(3))
-            For Each section As DesignSection In project.DesignSections
+            For Each section As SummaryTableBuilder.DesignSection In project.DesignSections
                 If section.CPTindex < BinaryResources.GetInt(1) And section.SPTindex >= BinaryResources.GetInt(1) Then
                     If section.SPTindex <= lastRecord Then
                         If (Not usedIndices.Contains(section.SPTindex)) Then
                             usedIndices.Add(section.SPTindex)
-                            Dim boringData As Boring = project.Borings(section.BoringIndex)
+                            Dim boringData As BoringHelpers.Boring = project.Borings(section.BoringIndex)
                             Dim topElevation As Double = boringData.EL(BinaryResources.GetInt(0))
                             Dim record As BoringRecord = project.SptRecords(section.SPTindex)
                             If record.Points IsNot Nothing Then

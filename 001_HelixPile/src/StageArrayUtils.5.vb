@@ -74,7 +74,7 @@ Partial Module StageArrayUtils
                 'Copy Line Loads
 
                 Try
-                    If MyFND.LineLoads.Count > 0 Then LineLoad.CopyStage_LineLoads(MyFND.LineLoads, i - 1, i)
+                    If MyFND.LineLoads.Count > 0 Then LineLoads.LineLoad.CopyStage_LineLoads(MyFND.LineLoads, i - 1, i)
                 Catch ex As Exception
                     'Don't do anything
                 End Try
@@ -276,7 +276,7 @@ Partial Module StageArrayUtils
             Catch ex As Exception
             End Try
             Try
-                If MyFND.LineLoads.Count > 0 Then LineLoad.CopyStage_LineLoads(MyFND.LineLoads, StageFrom, StageTo)
+                If MyFND.LineLoads.Count > 0 Then LineLoads.LineLoad.CopyStage_LineLoads(MyFND.LineLoads, StageFrom, StageTo)
             Catch ex As Exception
             End Try
 

@@ -140,7 +140,7 @@ Partial Module StageArrayUtils
         End If
     End Sub
     Public Sub AddStageForLineLoads(ByRef lineLoads As List(Of LineLoads.LineLoad), ByVal stageIndex As Integer)
-        Dim load As LineLoad
+        Dim load As LineLoads.LineLoad
         Dim previousIndex As Integer
         ' A Nothing list is skipped. An empty list runs the loop zero times.
         If lineLoads IsNot Nothing Then

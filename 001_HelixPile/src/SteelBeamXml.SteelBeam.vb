@@ -227,7 +227,7 @@ Partial Module SteelBeamXml
                 increasingIndex = increasingIndex + 1
                 line = LineInput(fileNum)
                 If increasingIndex >= 3 Then
-                    Call Smart_DecimalStringReplace(line)
+                    Call UnitConversions.Smart_DecimalStringReplace(line)
                     lineParsed = line.Split(vbTab)
                     If lineParsed.GetUpperBound(0) > 15 Then
 
@@ -280,7 +280,7 @@ Partial Module SteelBeamXml
 
                         If addProfile Then
                             If Not unitIndex = tags Then
-                                Dim unitFactors As UnitConversion = DetermineUnitConvertor(MaterialTable(tags - 1), MaterialTable(unitIndex - 1))
+                                Dim unitFactors As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(MaterialTable(tags - 1), MaterialTable(unitIndex - 1))
                                 Call ModifyUnits_SteelBeam(Beam, unitFactors, False)
                             End If
 

@@ -79,7 +79,7 @@ Partial Friend Module SteelBeamXml
                 If BeamIndex1 < 3 Then Continue Do 'Skip header lines
                 '========================
                 MyPath_Length = ""
-                Smart_DecimalStringReplace(FileLine, MyPath_Length)
+                UnitConversions.Smart_DecimalStringReplace(FileLine, MyPath_Length)
                 aa = FileLine.Split(ChrW(20))
 
                 If aa.GetUpperBound(0) > 15 Then
@@ -151,7 +151,7 @@ Partial Friend Module SteelBeamXml
 
                     If FileNumBeam = True Then
                         If ExcludeCompact <> tmpStandard Then
-                            Call ModifyUnits_SteelBeam(MyBeam, DetermineUnitConvertor(MaterialTable(tmpStandard - 1), MaterialTable(ExcludeCompact - 1)), False)
+                            Call ModifyUnits_SteelBeam(MyBeam, UnitConversions.DetermineUnitConvertor(MaterialTable(tmpStandard - 1), MaterialTable(ExcludeCompact - 1)), False)
                         End If
                         Dim IsInColumn As Boolean = False
 
@@ -214,7 +214,7 @@ Partial Friend Module SteelBeamXml
             End Try
             Do Until EOF(System_Number)
                 FileLine = LineInput(System_Number)
-                Smart_DecimalStringReplace(FileLine, "")
+                UnitConversions.Smart_DecimalStringReplace(FileLine, "")
                 aa = FileLine.Split(CChar(Sep))
                 FL = aa(0)
                 delimiter = CInt(aa(1))

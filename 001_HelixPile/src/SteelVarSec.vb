@@ -41,7 +41,7 @@ Class SteelVarSec
     Overrides Function CheckMaterialIndexes()
         ' Clamps the index so Concrete(ConcreteId) in getA, getMass and GenerateSection stays
         ' within the array.
-        ConcreteId = Min(ConcreteId, Concrete.GetUpperBound(0))
+        ConcreteId = Min(ConcreteId, ModMain.Concrete.GetUpperBound(0))
     End Function
     Overrides Function getE()
         Return steelbeam.E
@@ -54,8 +54,8 @@ Class SteelVarSec
             ' Linear interpolation from the previous section (percentage 0) to this one
             ' (percentage 1). For example, previous D 400, this D 300 and percentage 0.25 give
             ' 375.
-            Dim D1 As Single = percentage * (steelbeam.D - NonHelicalSections(previousSectionId).getSteelSection.D) + NonHelicalSections(previousSectionId).getSteelSection.D
-            Dim tp1 As Single = percentage * (-NonHelicalSections(previousSectionId).getSteelSection.tp + steelbeam.tP) + NonHelicalSections(previousSectionId).getSteelSection.tp
+            Dim D1 As Single = percentage * (steelbeam.D - ModMain.NonHelicalSections(previousSectionId).getSteelSection.D) + ModMain.NonHelicalSections(previousSectionId).getSteelSection.D
+            Dim tp1 As Single = percentage * (-ModMain.NonHelicalSections(previousSectionId).getSteelSection.tp + steelbeam.tP) + ModMain.NonHelicalSections(previousSectionId).getSteelSection.tp
             ' Annulus inertia π(D⁴ − d⁴)/64 with d = D − 2tp. The tapered branch always treats the
             ' section as a circular pipe, whatever steelbeam.Type is, and ignores Rotation.
             Return PI * D1 ^ 4 / 64 - PI * (D1 - tp1 * 2) ^ 4 / 64
@@ -70,8 +70,8 @@ Class SteelVarSec
         ' prismatic branch getI + getIz therefore always equals Ixx + Iyy.
         Dim theta As Single = PI / 2 + steelbeam.Rotation * 2 * PI / 360 'in radians
             If isNonPrismatic Then 
-                Dim D1 As Single = percentage * (steelbeam.D - NonHelicalSections(previousSectionId).getSteelSection.D) + NonHelicalSections(previousSectionId).getSteelSection.D
-                Dim tp1 As Single = percentage * (-NonHelicalSections(previousSectionId).getSteelSection.tp + steelbeam.tP) + NonHelicalSections(previousSectionId).getSteelSection.tp
+                Dim D1 As Single = percentage * (steelbeam.D - ModMain.NonHelicalSections(previousSectionId).getSteelSection.D) + ModMain.NonHelicalSections(previousSectionId).getSteelSection.D
+                Dim tp1 As Single = percentage * (-ModMain.NonHelicalSections(previousSectionId).getSteelSection.tp + steelbeam.tP) + ModMain.NonHelicalSections(previousSectionId).getSteelSection.tp
                 Return PI * D1 ^ 4 / 64 - PI * (D1 - tp1 * 2) ^ 4 / 64
             Else
                 Return (steelbeam.Ixx + steelbeam.Iyy) / 2 + (steelbeam.Ixx - steelbeam.Iyy) / 2 * Cos(2 * theta)
@@ -81,9 +81,9 @@ Class SteelVarSec
     Overrides Function getA(optional ByVal Isplugged as boolean = false,optional ByVal percentage as Single = 1,optional ByVal previousSectionId as Integer = 0,optional ByVal isNonPrismatic as boolean = false) 
         Dim A As Single = 0
         If isNonPrismatic then 
-        Dim D1 As Single = percentage * (steelbeam.D - NonHelicalSections(previousSectionId).getSteelSection.D) + NonHelicalSections(previousSectionId).getSteelSection.D
-        Dim tp1 As Single = percentage * (-NonHelicalSections(previousSectionId).getSteelSection.tp + steelbeam.tP) + NonHelicalSections(previousSectionId).getSteelSection.tp
-        Dim D2 As Single = percentage * ((-NonHelicalSections(previousSectionId).D) + D) + NonHelicalSections(previousSectionId).D
+        Dim D1 As Single = percentage * (steelbeam.D - ModMain.NonHelicalSections(previousSectionId).getSteelSection.D) + ModMain.NonHelicalSections(previousSectionId).getSteelSection.D
+        Dim tp1 As Single = percentage * (-ModMain.NonHelicalSections(previousSectionId).getSteelSection.tp + steelbeam.tP) + ModMain.NonHelicalSections(previousSectionId).getSteelSection.tp
+        Dim D2 As Single = percentage * ((-ModMain.NonHelicalSections(previousSectionId).D) + D) + ModMain.NonHelicalSections(previousSectionId).D
         ' Without grout, D2 is forced to 0 so neither concrete branch runs.
         if Not HasConcrete Then D2 = 0
         A = PI * D1 ^ 2 / 4 - PI * (D1 - tp1 * 2) ^ 2 / 4
@@ -91,11 +91,11 @@ Class SteelVarSec
             ' When the grout is wider than the steel, the concrete is the grout circle minus the
             ' steel area already in A. It is converted to steel by the modular ratio Ec/Es. For
             ' example, Ec/Es 0.1, grout circle 100000 and steel 8000 add 9200.
-            A += Concrete(ConcreteId).E / steelbeam.E * (PI * D2 ^ 2 / 4 - A)
+            A += ModMain.Concrete(ConcreteId).E / steelbeam.E * (PI * D2 ^ 2 / 4 - A)
         elseif D2 < D1 And D2 > 0 Then
             ' Grout narrower than the steel sits inside it, so its whole circle is added, scaled
             ' by Ec/Es.
-            A += Concrete(ConcreteId).E / steelbeam.E * (PI * D2 ^ 2 / 4)
+            A += ModMain.Concrete(ConcreteId).E / steelbeam.E * (PI * D2 ^ 2 / 4)
         End If 
         else 
         A = steelbeam.A
@@ -103,9 +103,9 @@ Class SteelVarSec
             If D >= steelbeam.D Then
                 ' Same transformed-area rule as the tapered branch. A still holds only steelbeam.A
                 ' here, so the subtraction removes the steel area exactly once.
-                A += Concrete(ConcreteId).E / steelbeam.E * (PI * (D ^ 2) / 4 - A)
+                A += ModMain.Concrete(ConcreteId).E / steelbeam.E * (PI * (D ^ 2) / 4 - A)
             ElseIf D < steelbeam.D And D > 0 Then
-                A += Concrete(ConcreteId).E / steelbeam.E * (PI * (D ^ 2) / 4)
+                A += ModMain.Concrete(ConcreteId).E / steelbeam.E * (PI * (D ^ 2) / 4)
             End If
         End If
         end if
@@ -115,9 +115,9 @@ Class SteelVarSec
     Overrides Function getAbearing(optional ByVal Isplugged as boolean = false,optional ByVal percentage as Single = 1,optional ByVal previousSectionId as Integer = 0,optional ByVal isNonPrismatic as boolean = false) 
         Dim A As Single
         If isNonPrismatic then 
-        Dim D1 As Single = percentage * (steelbeam.D - NonHelicalSections(previousSectionId).getSteelSection.D) + NonHelicalSections(previousSectionId).getSteelSection.D
-        Dim tp1 As Single = percentage * (-NonHelicalSections(previousSectionId).getSteelSection.tp + steelbeam.tP) + NonHelicalSections(previousSectionId).getSteelSection.tp
-        Dim D2 As Single = percentage * ((-NonHelicalSections(previousSectionId).D) + D) + NonHelicalSections(previousSectionId).D
+        Dim D1 As Single = percentage * (steelbeam.D - ModMain.NonHelicalSections(previousSectionId).getSteelSection.D) + ModMain.NonHelicalSections(previousSectionId).getSteelSection.D
+        Dim tp1 As Single = percentage * (-ModMain.NonHelicalSections(previousSectionId).getSteelSection.tp + steelbeam.tP) + ModMain.NonHelicalSections(previousSectionId).getSteelSection.tp
+        Dim D2 As Single = percentage * ((-ModMain.NonHelicalSections(previousSectionId).D) + D) + ModMain.NonHelicalSections(previousSectionId).D
         A = PI * D1 ^ 2 / 4 - PI * (D1 - tp1 * 2) ^ 2 / 4
         ' A plugged tapered pipe counts its full circle instead of the steel ring.
         if Isplugged then
@@ -234,7 +234,7 @@ Class SteelVarSec
     Overrides Function getD(optional ByVal percentage as Single = 1,optional ByVal previousSectionId as Integer = 0,optional ByVal isNonPrismatic as boolean = false)
             if isNonPrismatic then 
             ' The grout diameter enters the max here without a HasConcrete check.
-            return max(CSng(percentage * (steelbeam.D - NonHelicalSections(previousSectionId).getSteelSection.D) + NonHelicalSections(previousSectionId).getSteelSection.D),D)
+            return max(CSng(percentage * (steelbeam.D - ModMain.NonHelicalSections(previousSectionId).getSteelSection.D) + ModMain.NonHelicalSections(previousSectionId).getSteelSection.D),D)
             else
             Dim D1 As Single
             If steelbeam.Type = 0 Or steelbeam.Type = 3 Or steelbeam.Type = 2 Then
@@ -258,7 +258,7 @@ Class SteelVarSec
             ' Taper half-angle in degrees: atan of the radius change over the segment length Li
             ' scaled by ConvLD. For example, previous D 400, this D 300 and length 5000 give
             ' atan(50/5000) ≈ 0.57°. The angle is positive when the section narrows.
-            Return 180 / PI * Atan((NonHelicalSections(previousSectionid).getSteelSection.D - steelbeam.D) / 2 / (GeneralInfo().ConvLD * Li))
+            Return 180 / PI * Atan((ModMain.NonHelicalSections(previousSectionid).getSteelSection.D - steelbeam.D) / 2 / (MOD_3D_Project.GeneralInfo().ConvLD * Li))
         Else
             Return 0
         End If
@@ -267,7 +267,7 @@ Class SteelVarSec
             if isNonPrismatic Then
                 ' The tapered side width is the interpolated steel D only; grout is not
                 ' considered.
-                Return CSng(percentage * (steelbeam.D - NonHelicalSections(previousSectionId).getSteelSection.D) + NonHelicalSections(previousSectionId).getSteelSection.D)
+                Return CSng(percentage * (steelbeam.D - ModMain.NonHelicalSections(previousSectionId).getSteelSection.D) + ModMain.NonHelicalSections(previousSectionId).getSteelSection.D)
             else
                 Dim D1 As Single
                 If steelbeam.Type = 0 Or steelbeam.Type = 3 Or steelbeam.Type = 2 Then
@@ -322,9 +322,9 @@ Class SteelVarSec
 		if isNonPrismatic then
         With steelbeam
 		Dim  A As Single = 0
-		Dim D1 As Single = percentage * (steelbeam.D - NonHelicalSections(previousSectionId).getD) + NonHelicalSections(previousSectionId).getD
-        Dim tp1 As Single = percentage * (-NonHelicalSections(previousSectionId).getTp + steelbeam.tP) + NonHelicalSections(previousSectionId).getTp
-        Dim D2 As Single = percentage * ((-NonHelicalSections(previousSectionId).D) + D) + NonHelicalSections(previousSectionId).D
+		Dim D1 As Single = percentage * (steelbeam.D - ModMain.NonHelicalSections(previousSectionId).getD) + ModMain.NonHelicalSections(previousSectionId).getD
+        Dim tp1 As Single = percentage * (-ModMain.NonHelicalSections(previousSectionId).getTp + steelbeam.tP) + ModMain.NonHelicalSections(previousSectionId).getTp
+        Dim D2 As Single = percentage * ((-ModMain.NonHelicalSections(previousSectionId).D) + D) + ModMain.NonHelicalSections(previousSectionId).D
 		A = PI * D1 ^ 2 / 4 - PI * (D1 - tp1 * 2) ^ 2 / 4
 		if isplugged then
             A = PI * D1 ^ 2 / 4
@@ -359,7 +359,7 @@ Class SteelVarSec
         Dim steelbeam2 As MOD_SteelBeams.SteelBeam 
         if (isNonPrismatic) Then
         ' The grout diameter is interpolated the same way as the steel.
-        D1 = NonHelicalSections(previousSectionId).D + (D - NonHelicalSections(previousSectionId).D) * percentage
+        D1 = ModMain.NonHelicalSections(previousSectionId).D + (D - ModMain.NonHelicalSections(previousSectionId).D) * percentage
         steelbeam2=getSteelSection(percentage, previousSectionId, true)
         SectionGraphics.inputDrawdata(D1, steelbeam2, HasConcrete)
 
@@ -378,10 +378,10 @@ Class SteelVarSec
         If (isNonPrismatic) Then
         ' Tapered side views get both end steel sections and both grout diameters. Grout diameters
         ' are scaled by ConvDX before drawing.
-        SideGraphics.inputDrawdata(Lall, DL, Li, D * GeneralInfo().ConvDX, steelbeam, NonHelicalSections(previousSectionId).getSteelSection, pointofAxis, scaleX, scaleY, MOD_3D_Project.Project3D.GeneralInfo.ConvDX, isNonPrismatic, NonHelicalSections(previousSectionId).D * MOD_3D_Project.GeneralInfo().ConvDX)
+        SideGraphics.inputDrawdata(Lall, DL, Li, D * MOD_3D_Project.GeneralInfo().ConvDX, steelbeam, ModMain.NonHelicalSections(previousSectionId).getSteelSection, pointofAxis, scaleX, scaleY, MOD_3D_Project.Project3D.GeneralInfo.ConvDX, isNonPrismatic, ModMain.NonHelicalSections(previousSectionId).D * MOD_3D_Project.GeneralInfo().ConvDX)
         Else 
         ' Passing steelbeam as both ends draws a constant section.
-        SideGraphics.inputDrawdata(Lall, DL, Li, D * GeneralInfo().ConvDX, steelbeam, steelbeam, pointofAxis, scaleX, scaleY, MOD_3D_Project.Project3D.GeneralInfo.ConvDX)
+        SideGraphics.inputDrawdata(Lall, DL, Li, D * MOD_3D_Project.GeneralInfo().ConvDX, steelbeam, steelbeam, pointofAxis, scaleX, scaleY, MOD_3D_Project.Project3D.GeneralInfo.ConvDX)
         End If
 
 
@@ -394,7 +394,7 @@ Class SteelVarSec
         x.WriteStartElement("NonHelicalSection")
         x.WriteAttributeString("ID", id)
         x.WriteElementString("SectionType", SectionType)
-        x.WriteElementString("UnitSystem", Project3D.GeneralInfo.UnitSystem)
+        x.WriteElementString("UnitSystem", MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
         x.WriteElementString("Name", Name)
         x.WriteElementString("D", D)
         x.WriteElementString("ConcreteId", ConcreteId)
@@ -450,11 +450,11 @@ Class SteelVarSec
         ConcreteId = concretesection.ConcMatIndex
         ' Only the first steel beam of the concrete section is taken over.
         steelbeam = concretesection.SteelBMS(0).BM
-        SectionConcreteSection.SetFcFy(Concrete, RebarSteel)
+        SectionConcreteSection.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
         ' A zero modulus falls back to Steel(0).E, because getA divides by it and the fiber
         ' sections scale by it.
         If steelbeam.E = 0 Then
-            steelbeam.E = Steel(0).E
+            steelbeam.E = ModMain.Steel(0).E
         End If
     End Sub
      Friend Sub WizardInput(ByVal H,ByVal ConcMatindex,ByVal BM, ByVal HasConcB)
@@ -464,7 +464,7 @@ Class SteelVarSec
          steelbeam = BM
          ' Same fallback as ParametrizationFromConcreteSection.
          If steelbeam.E = 0 Then
-            steelbeam.E = Steel(0).E
+            steelbeam.E = ModMain.Steel(0).E
          End If
     End Sub
     Function getConcreteSection(Optional ByVal istappered = false,Optional ByVal percentage = 1)
@@ -485,8 +485,8 @@ Class SteelVarSec
 		if isNonPrismatic or percentage <> 1 then
             Dim pipeBeam As MOD_SteelBeams.SteelBeam = steelbeam
             ' The same linear interpolation written as −p(Dprev − D) + Dprev.
-            Dim D2 As Single = -percentage * (NonHelicalSections(previousSectionId).getSteelSection.D - steelbeam.D) + NonHelicalSections(previousSectionId).getSteelSection.D
-            Dim tp2 As Single = -percentage * (NonHelicalSections(previousSectionId).getSteelSection.tp - steelbeam.tP) + NonHelicalSections(previousSectionId).getSteelSection.tp
+            Dim D2 As Single = -percentage * (ModMain.NonHelicalSections(previousSectionId).getSteelSection.D - steelbeam.D) + ModMain.NonHelicalSections(previousSectionId).getSteelSection.D
+            Dim tp2 As Single = -percentage * (ModMain.NonHelicalSections(previousSectionId).getSteelSection.tp - steelbeam.tP) + ModMain.NonHelicalSections(previousSectionId).getSteelSection.tp
             ' The result is always pipe geometry built from D2 and tp2.
             CalculateSteelbeamPipe(pipeBeam, D2, tp2)
         Return pipeBeam
@@ -548,14 +548,14 @@ Class SteelVarSec
             s = "Section Dimensions"
         ElseIf Type = 3 Then
             If steelbeam.Type = 0 Then
-                s = "H=" & steelbeam.D & GeneralInfo().UnitD & ", bf=" & steelbeam.bf & GeneralInfo().UnitD & ",tf=" & steelbeam.tf & GeneralInfo().UnitD & ",tw=" & steelbeam.tw & GeneralInfo().UnitD
+                s = "H=" & steelbeam.D & MOD_3D_Project.GeneralInfo().UnitD & ", bf=" & steelbeam.bf & MOD_3D_Project.GeneralInfo().UnitD & ",tf=" & steelbeam.tf & MOD_3D_Project.GeneralInfo().UnitD & ",tw=" & steelbeam.tw & MOD_3D_Project.GeneralInfo().UnitD
             ElseIf steelbeam.Type = 2 Then
-                s = "D=" & steelbeam.D & GeneralInfo().UnitD & ", tp=" & steelbeam.tP & GeneralInfo().UnitD
+                s = "D=" & steelbeam.D & MOD_3D_Project.GeneralInfo().UnitD & ", tp=" & steelbeam.tP & MOD_3D_Project.GeneralInfo().UnitD
             Else
                 If istampered Then
-                    s = "Dp1=" & steelbeam.D & GeneralInfo().UnitD & ", tp1=" & steelbeam.tP & GeneralInfo().UnitD & "Dp2=" & D2 & GeneralInfo().UnitD & ", tp2=" & Tp2 & GeneralInfo().UnitD
+                    s = "Dp1=" & steelbeam.D & MOD_3D_Project.GeneralInfo().UnitD & ", tp1=" & steelbeam.tP & MOD_3D_Project.GeneralInfo().UnitD & "Dp2=" & D2 & MOD_3D_Project.GeneralInfo().UnitD & ", tp2=" & Tp2 & MOD_3D_Project.GeneralInfo().UnitD
                 Else
-                    s = "Dp=" & steelbeam.D & GeneralInfo().UnitD & ", tp=" & steelbeam.tP & GeneralInfo().UnitD
+                    s = "Dp=" & steelbeam.D & MOD_3D_Project.GeneralInfo().UnitD & ", tp=" & steelbeam.tP & MOD_3D_Project.GeneralInfo().UnitD
                 End If
 
             End If
@@ -569,26 +569,26 @@ Class SteelVarSec
         If steelbeam.Type = 0 Then
             s(0, 1) = " Steel I beam section"
             s(1, 0) = "Section Dimensions"
-            s(1, 1) = "H=" & steelbeam.D & GeneralInfo().UnitD & ", bf=" & steelbeam.bf & GeneralInfo().UnitD & ",tf=" & steelbeam.tf & GeneralInfo().UnitD & ",tw=" & steelbeam.tw & GeneralInfo().UnitD
+            s(1, 1) = "H=" & steelbeam.D & MOD_3D_Project.GeneralInfo().UnitD & ", bf=" & steelbeam.bf & MOD_3D_Project.GeneralInfo().UnitD & ",tf=" & steelbeam.tf & MOD_3D_Project.GeneralInfo().UnitD & ",tw=" & steelbeam.tw & MOD_3D_Project.GeneralInfo().UnitD
         ElseIf steelbeam.Type = 2 Then
             s(0, 1) = " Steel Hollow Square section"
             s(1, 0) = "Section Dimensions"
-            s(1, 1) = "D=" & steelbeam.D & GeneralInfo().UnitD & ", tp=" & steelbeam.tP & GeneralInfo().UnitD
+            s(1, 1) = "D=" & steelbeam.D & MOD_3D_Project.GeneralInfo().UnitD & ", tp=" & steelbeam.tP & MOD_3D_Project.GeneralInfo().UnitD
         Else
             If istampered Then
                 s(0, 1) = " Tampered Steel Pipe Section"
                 s(1, 0) = "Section Dimensions"
-                s(1, 1) = "Dp1=" & steelbeam.D & GeneralInfo().UnitD & ", tp1=" & steelbeam.tP & GeneralInfo().UnitD & "Dp2=" & D2 & GeneralInfo().UnitD & ", tp2=" & Tp2 & GeneralInfo().UnitD
+                s(1, 1) = "Dp1=" & steelbeam.D & MOD_3D_Project.GeneralInfo().UnitD & ", tp1=" & steelbeam.tP & MOD_3D_Project.GeneralInfo().UnitD & "Dp2=" & D2 & MOD_3D_Project.GeneralInfo().UnitD & ", tp2=" & Tp2 & MOD_3D_Project.GeneralInfo().UnitD
             Else
                 s(0, 1) = " Steel Pipe Section"
                 s(1, 0) = "Section Dimensions"
-                s(1, 1) = "Dp=" & steelbeam.D & GeneralInfo().UnitD & ", tp=" & steelbeam.tP & GeneralInfo().UnitD
+                s(1, 1) = "Dp=" & steelbeam.D & MOD_3D_Project.GeneralInfo().UnitD & ", tp=" & steelbeam.tP & MOD_3D_Project.GeneralInfo().UnitD
             End If
         End If
 		s(2,0)="Section Grouting"
 		' Grouting is listed whenever D > 0, independent of HasConcrete.
 		if D>0 then
-		s(2,1)="Dgrout=" & D & GeneralInfo().UnitD
+		s(2,1)="Dgrout=" & D & MOD_3D_Project.GeneralInfo().UnitD
 		else
 		s(2,1)="No grouting"
 	    end if
@@ -596,12 +596,12 @@ Class SteelVarSec
     End Function
     Function DrawSection3D(ByVal xc, ByVal yc, ByVal zc, ByVal vertexId, ByVal connectWithPrevious, ByVal thetax, ByVal thetay, ByVal thetaz, ByVal wireOffset, Optional ByVal color = 0)
 		if steelbeam.Type=0 then
-		Return DrawSection3Dbeam(steelbeam.bf * GeneralInfo().ConvDX,steelbeam.D * GeneralInfo().ConvDX,steelbeam.tf * GeneralInfo().ConvDX,steelbeam.tw * GeneralInfo().ConvDX , xc, yc, zc, vertexId, connectWithPrevious, thetax, thetay, thetaz, wireOffset, color)
+		Return DrawSection3Dbeam(steelbeam.bf * MOD_3D_Project.GeneralInfo().ConvDX,steelbeam.D * MOD_3D_Project.GeneralInfo().ConvDX,steelbeam.tf * MOD_3D_Project.GeneralInfo().ConvDX,steelbeam.tw * MOD_3D_Project.GeneralInfo().ConvDX , xc, yc, zc, vertexId, connectWithPrevious, thetax, thetay, thetaz, wireOffset, color)
 		elseif steelbeam.Type=2 then
-		Return DrawSection3Dhs(steelbeam.D * GeneralInfo().ConvDX, steelbeam.tP * GeneralInfo().ConvDX, xc, yc, zc, vertexId, connectWithPrevious, thetax, thetay, thetaz, wireOffset, color)
+		Return DrawSection3Dhs(steelbeam.D * MOD_3D_Project.GeneralInfo().ConvDX, steelbeam.tP * MOD_3D_Project.GeneralInfo().ConvDX, xc, yc, zc, vertexId, connectWithPrevious, thetax, thetay, thetaz, wireOffset, color)
 		else
         ' The inner diameter is D − 2tp; both diameters are scaled by ConvDX.
-        Return DrawSection3DPipe(steelbeam.D * GeneralInfo().ConvDX, (steelbeam.D - 2 * steelbeam.tP) * GeneralInfo().ConvDX, xc, yc, zc, vertexId, connectWithPrevious, thetax, thetay, thetaz, wireOffset, color)
+        Return DrawSection3DPipe(steelbeam.D * MOD_3D_Project.GeneralInfo().ConvDX, (steelbeam.D - 2 * steelbeam.tP) * MOD_3D_Project.GeneralInfo().ConvDX, xc, yc, zc, vertexId, connectWithPrevious, thetax, thetay, thetaz, wireOffset, color)
 		end if
 	End Function
     ''' <summary>
@@ -1287,20 +1287,20 @@ Class SteelVarSec
         ' Weight per unit length: the grout circle times the concrete unit weight, plus the steel
         ' area times the steel unit weight. The sum is divided by the water unit weight times
         ' ConvG.
-        Dim Vol As Double = Math.PI * D ^ 2 / 4 * Concrete(ConcreteId).g + Steel(0).g * steelbeam.A
-        Return Vol / (DesignSections(0).Water.g * DesignSections(0).ProjectInfo.ConvG)
+        Dim Vol As Double = Math.PI * D ^ 2 / 4 * ModMain.Concrete(ConcreteId).g + ModMain.Steel(0).g * steelbeam.A
+        Return Vol / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG)
     End Function
     Sub GenerateSection(ByRef sectionId As Integer, ByRef materialId As Integer)
-        Dim convx4 As Double = GeneralInfo().ConvDX ^ 4
-        Dim convx2 As Double = GeneralInfo().ConvDX ^ 2
-        Dim cx As Double = GeneralInfo().ConvDX
+        Dim convx4 As Double = MOD_3D_Project.GeneralInfo().ConvDX ^ 4
+        Dim convx2 As Double = MOD_3D_Project.GeneralInfo().ConvDX ^ 2
+        Dim cx As Double = MOD_3D_Project.GeneralInfo().ConvDX
         Dim convE As Double
         ' For UnitSystem 1 the stress factor is derived from the length factor as 1/ConvDX²;
         ' otherwise ConvE is used.
-        If GeneralInfo().UnitSystem = 1 Then
-            convE = 1 / GeneralInfo().ConvDX ^ 2
+        If MOD_3D_Project.GeneralInfo().UnitSystem = 1 Then
+            convE = 1 / MOD_3D_Project.GeneralInfo().ConvDX ^ 2
         Else
-            convE = GeneralInfo().ConvE
+            convE = MOD_3D_Project.GeneralInfo().ConvE
         End If
         Dim ce As Double = convE
         ' With percentage 1 and no taper, this returns the section's own steelbeam.
@@ -1323,7 +1323,7 @@ Class SteelVarSec
                 .id = materialId + 1
             }
         ' 0.002 is the strain passed alongside Fc.
-        concPopovic.inputconcrete(Concrete(ConcMatid).Fc * ce, 0.002, Concrete(ConcMatid).E * convE)
+        concPopovic.inputconcrete(ModMain.Concrete(ConcMatid).Fc * ce, 0.002, ModMain.Concrete(ConcMatid).E * convE)
         concPopovic.printmaterial(concPopovic.id)
 
         'define the number of fibers
@@ -1337,11 +1337,11 @@ Class SteelVarSec
                     .id = materialId + 2
                 }
             ' The confined model takes the steel Fy, Type, D and tp.
-            ConcLC.inputconfinedConcrete(Concrete(ConcMatid).Fc * ce, 0.002, Concrete(ConcMatid).E * convE, steel1.Fy * ce, steel1.Type, steel1.D * cx, steel1.tP * cx)
+            ConcLC.inputconfinedConcrete(ModMain.Concrete(ConcMatid).Fc * ce, 0.002, ModMain.Concrete(ConcMatid).E * convE, steel1.Fy * ce, steel1.Type, steel1.D * cx, steel1.tP * cx)
 
             'do the cross sectional analysis and extract the elastic rigidities
             fibers.Add(New SteelPipe)
-            fibers(fibers.Count - 1).inputSteelPipe(steel01.id, ConcLC.id, concPopovic.id, (steel1.D - 2 * steel1.tP) * cx, steel1.D * cx, steel1.E * convE, D * cx, Concrete(ConcMatid).E * convE)
+            fibers(fibers.Count - 1).inputSteelPipe(steel01.id, ConcLC.id, concPopovic.id, (steel1.D - 2 * steel1.tP) * cx, steel1.D * cx, steel1.E * convE, D * cx, ModMain.Concrete(ConcMatid).E * convE)
 
         ElseIf steel1.Type = 2 Then
 
@@ -1349,27 +1349,27 @@ Class SteelVarSec
             Dim ConcLC As New ConcLiangRec With {
                     .id = materialId + 2
                 }
-            ConcLC.inputconfinedConcrete(Concrete(ConcMatid).Fc * ce, 0.002, Concrete(ConcMatid).E * convE, steel1.Fy * ce, steel1.Type, steel1.D * cx, steel1.tP * cx)
+            ConcLC.inputconfinedConcrete(ModMain.Concrete(ConcMatid).Fc * ce, 0.002, ModMain.Concrete(ConcMatid).E * convE, steel1.Fy * ce, steel1.Type, steel1.D * cx, steel1.tP * cx)
 
 
             'do the cross sectional analysis and extract the elastic rigidities
             fibers.Add(New SteelHollowSquare)
-            fibers(fibers.Count - 1).inputSteelHollowSquare(steel01.id, ConcLC.id, concPopovic.id, steel1.D * cx, steel1.tP * cx, steel1.E * convE, D * cx, Concrete(ConcMatid).E * convE)
+            fibers(fibers.Count - 1).inputSteelHollowSquare(steel01.id, ConcLC.id, concPopovic.id, steel1.D * cx, steel1.tP * cx, steel1.E * convE, D * cx, ModMain.Concrete(ConcMatid).E * convE)
 
 
         ElseIf steel1.Type = 0 Then
             Dim concretefiber As New concPopovic With {
                     .id = materialId + 2
             }
-            concretefiber.inputconcrete(Concrete(ConcMatid).Fc * ce, 0.002, Concrete(ConcMatid).E * convE)
+            concretefiber.inputconcrete(ModMain.Concrete(ConcMatid).Fc * ce, 0.002, ModMain.Concrete(ConcMatid).E * convE)
             fibers.Add(New steelIbeam)
-            fibers(fibers.Count - 1).inputSteelIbeam(steel01.id, concretefiber.id, concPopovic.id, steel1.bf * cx, steel1.tf * cx, steel1.D * cx, steel1.tw * cx, steel1.E * convE, steel1.J, steel1.Iyy, D * cx, Concrete(ConcMatid).E * convE)
+            fibers(fibers.Count - 1).inputSteelIbeam(steel01.id, concretefiber.id, concPopovic.id, steel1.bf * cx, steel1.tf * cx, steel1.D * cx, steel1.tw * cx, steel1.E * convE, steel1.J, steel1.Iyy, D * cx, ModMain.Concrete(ConcMatid).E * convE)
         End If
 
         ' g sums steel E·J/1.6 and concrete E times the grout circle's inertia πD⁴/64, divided by
         ' 1.4. It is passed to PrintSection with the fibers.
         Dim g As Double = steel1.E * convE / 1.6 * steel1.J
-        g += Concrete(ConcMatid).E * convE / 1.4 * (PI * D ^ 4 / 64)
+        g += ModMain.Concrete(ConcMatid).E * convE / 1.4 * (PI * D ^ 4 / 64)
         fibers(fibers.Count - 1).PrintSection(sectionId, g)
         ' The id is recorded for later reference, and sectionId advances by one.
         OpenseesSectionid = sectionId

@@ -13,32 +13,32 @@ Partial Module StrutModel
         Sub FromString(ByRef sEntry0 As String, ByRef Del As String, ByRef Ver As Double, ByRef UnitEnd As Integer, ByRef UnitSystem As ProjectInfoHelper.ProjectInfo2)
 
             'Όνομα διατομής
-            Name = GetTextToCharNew(sEntry0, UnitEnd, Del)
+            Name = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
             'Κατασκευαστής
-            Manufacturer = GetTextToCharNew(sEntry0, UnitEnd, vbTab)
+            Manufacturer = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, vbTab)
             'Γεωμετρία Διατομής
             UnitEnd = StringToStrut(sEntry0, UnitEnd, MainStrutSection, Del, Ver)
 
             'Ενεργοποίηση γρύλου
-            UseJack = GetTextToCharNew(sEntry0, UnitEnd, Del)
+            UseJack = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
             'Έκταση ενεργής έκτασης γρύλου
-            Lhydraulics = GetTextToCharNew(sEntry0, UnitEnd, Del)
+            Lhydraulics = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
             'Ενεργή επιφάνεια γρύλου
-            Ahydraulics = GetTextToCharNew(sEntry0, UnitEnd, Del)
+            Ahydraulics = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
             'Μέτρο Ελαστικότητας υγρού
-            Efluid = GetTextToCharNew(sEntry0, UnitEnd, Del)
+            Efluid = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
             'Εξωτερική διάμετρος κυλίνδρου
-            Dhydraulic = GetTextToCharNew(sEntry0, UnitEnd, Del)
+            Dhydraulic = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
             'Μέγιστο Μήκος γρύλου
-            LHydraulicUnit = GetTextToCharNew(sEntry0, UnitEnd, Del)
+            LHydraulicUnit = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
             'Αριθμός ενεργών γρύλων
-            NumberOfHydraulicUnits = GetTextToCharNew(sEntry0, UnitEnd)
+            NumberOfHydraulicUnits = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
             'Μετακίνηση τερματισμού προέντασης
-            Lconnect = GetTextToCharNew(sEntry0, UnitEnd)
+            Lconnect = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
             'Συμμετρία αρχικών μεταβάσεων
-            TransitionsAreSymmetrical = GetTextToCharNew(sEntry0, UnitEnd)
+            TransitionsAreSymmetrical = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
             'Αριθμός μεταβάτικων διατομών στο αριστερό τμήμα
-            Dim NDL As Integer = GetTextToCharNew(sEntry0, UnitEnd)
+            Dim NDL As Integer = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
             LeftTransitions.Clear()
             If NDL >= 0 Then
                 Dim tbt As StrutTransition
@@ -48,7 +48,7 @@ Partial Module StrutModel
                 Next
             End If
             'Αριθμός μεταβάτικων διατομών στο δεξί τμήμα
-            Dim NDR As Integer = GetTextToCharNew(sEntry0, UnitEnd)
+            Dim NDR As Integer = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
             RightTransitions.Clear()
             If NDR >= 0 Then
                 Dim tbt As StrutTransition
@@ -58,17 +58,17 @@ Partial Module StrutModel
                 Next
             End If
             ''Μεγέθη κατά EC3
-            HasRatedStrength = GetTextToCharNew(sEntry0, UnitEnd)
+            HasRatedStrength = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
 
-            Pall = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            Pyield = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            FySteel = GetTextToCharNew(sEntry0, UnitEnd)
+            Pall = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            Pyield = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            FySteel = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
 
             'Caps
             'Πλήθος υποβιομηχανικών προφίλ
             CapProfiles.Clear()
             If ((Ver >= 4.00)) Then
-                Dim mCount As Integer = GetTextToCharNew(sEntry0, UnitEnd)
+                Dim mCount As Integer = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
                 If mCount >= 0 Then
                     Dim tcpr As New CapProfile
                     For i As Integer = 0 To mCount
@@ -93,22 +93,22 @@ Partial Module StrutModel
             End If
 
             If ((Ver >= 6.31)) Then
-                JackType = GetTextToCharNew(sEntry0, UnitEnd, Del)
-                DhydInner = GetTextToCharNew(sEntry0, UnitEnd)
+                JackType = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+                DhydInner = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
             Else
                 JackType = 0
                 DhydInner = Math.Round(Dhydraulic * 0.9, UnitSystem.Alignment)
             End If
 
             If ((Ver >= 4.16)) Then
-                HYD_Lmax = GetTextToCharNew(sEntry0, UnitEnd, Del)
-                HYD_Lmin = GetTextToCharNew(sEntry0, UnitEnd)
-                Dim NM As Integer = GetTextToCharNew(sEntry0, UnitEnd)
+                HYD_Lmax = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+                HYD_Lmin = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
+                Dim NM As Integer = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
                 StandardLengths.Clear()
                 If NM >= 1 Then
                     Dim tLcr As Double
                     For i As Integer = 0 To NM - 1
-                        tLcr = GetTextToCharNew(sEntry0, UnitEnd)
+                        tLcr = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
                         StandardLengths.Add(tLcr)
                     Next
                 End If
@@ -117,7 +117,7 @@ Partial Module StrutModel
                 HYD_Lmin = Math.Round(LHydraulicUnit * 0.98 * 18, 3)
             End If
             If ((Ver >= 6.32)) Then
-                HYD_Lout = GetTextToCharNew(sEntry0, UnitEnd)
+                HYD_Lout = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
             Else
                 HYD_Lout = Math.Round(156 * 0.98 * HYD_Lmin, 3)
             End If
@@ -164,36 +164,36 @@ Partial Module StrutModel
         Sub TransitionFromString(ByRef sEntry0 As String, ByRef UnitEnd As Integer, ByRef tBT As StrutTransition, ByRef Del As String, ByRef Ver As Double)
 
             If ((Ver >= 6.33)) Then
-                tBT.ID = GetTextToCharNew(sEntry0, UnitEnd, Del)
+                tBT.ID = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
             Else
                 tBT.ID = ("no-id-set")
             End If
 
-            tBT.ShapeType = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.Length = GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.ShapeType = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.Length = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
 
-            tBT.ConnectionFlangeEnd = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.ConnectionFlangeStart = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.tFlanges = GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.ConnectionFlangeEnd = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.ConnectionFlangeStart = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.tFlanges = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
 
-            tBT.Bstart = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.Bend = GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.Bstart = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.Bend = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
 
-            tBT.Dstart = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.Dend = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.WebThickness = GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.Dstart = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.Dend = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.WebThickness = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
 
-            tBT.HasStiffenersStart = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.HasStiffenersEnd = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.StiffennersConnect = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.Lstiff1 = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.Lstiff2 = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.Dstiff1 = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.Dstiff2 = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.Tstiff = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.Nstiffeners = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.Nitems = GetTextToCharNew(sEntry0, UnitEnd, Del)
-            tBT.Offset = GetTextToCharNew(sEntry0, UnitEnd)
+            tBT.HasStiffenersStart = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.HasStiffenersEnd = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.StiffennersConnect = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.Lstiff1 = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.Lstiff2 = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.Dstiff1 = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.Dstiff2 = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.Tstiff = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.Nstiffeners = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.Nitems = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd, Del)
+            tBT.Offset = UnitConversions.GetTextToCharNew(sEntry0, UnitEnd)
         End Sub
         Function TransitionToDataBaseString(ByRef Del As String, ByRef Ver As Double, ByRef tBT As StrutTransition, ByRef UnitSystem As ProjectInfoHelper.ProjectInfo2) As String
             TransitionToDataBaseString = TransitionToDataBaseString & (Ver) & vbTab
@@ -221,9 +221,9 @@ Partial Module StrutModel
 
             'Κεφαλή
             FSC.Clear()
-            temp = GetTextToCharNew(s, dFrom)
+            temp = UnitConversions.GetTextToCharNew(s, dFrom)
 
-            Dim MX As Integer = GetTextToCharNew(s, dFrom)
+            Dim MX As Integer = UnitConversions.GetTextToCharNew(s, dFrom)
             If MX >= 0 Then
                 Dim tbt As Strut
                 For i As Integer = 0 To MX
@@ -232,7 +232,7 @@ Partial Module StrutModel
                     FSC.Add(tbt)
                 Next
             End If
-            temp = GetTextToCharNew(s, dFrom)
+            temp = UnitConversions.GetTextToCharNew(s, dFrom)
             'End Section
 
         End Sub

@@ -6,18 +6,18 @@ Partial Module StrutModel
 
         Public Sub CapProfileFromString(ByRef text As String, ByRef position As Integer, ByRef separator As String, ByRef unitFactor As Double, ByRef profile As CapProfile)
             With profile
-                .Name = GetTextToCharNew(text, position, ";")
-                .IsEndPinned = GetTextToCharNew(text, position, ";")
-                .IsStartPinned = GetTextToCharNew(text, position, ";")
-                Dim count As Integer = GetTextToCharNew(text, position, ";")
+                .Name = UnitConversions.GetTextToCharNew(text, position, ";")
+                .IsEndPinned = UnitConversions.GetTextToCharNew(text, position, ";")
+                .IsStartPinned = UnitConversions.GetTextToCharNew(text, position, ";")
+                Dim count As Integer = UnitConversions.GetTextToCharNew(text, position, ";")
                 .Pressures = Nothing
                 .Lengths = Nothing
                 If count >= 0 Then
                     ReDim Preserve .Pressures(count)
                     ReDim Preserve .Lengths(count)
                     For index = 0 To count
-                        .Pressures(index) = GetTextToCharNew(text, position, separator)
-                        .Lengths(index) = GetTextToCharNew(text, position, ";")
+                        .Pressures(index) = UnitConversions.GetTextToCharNew(text, position, separator)
+                        .Lengths(index) = UnitConversions.GetTextToCharNew(text, position, ";")
                     Next
 
                 End If
@@ -42,17 +42,17 @@ Partial Module StrutModel
         End Function
         Public Sub StrutPlateFromString(ByRef text As String, ByRef position As Integer, ByRef plate As StrutPlate, ByRef separator As String, ByRef unitFactor As Double)
             With plate
-                .HasStiffeners = GetTextToCharNew(text, position, separator)
-                .PlateWidth = GetTextToCharNew(text, position, separator)
-                .PlateDepth = GetTextToCharNew(text, position, separator)
-                .Dstiff1 = GetTextToCharNew(text, position, separator)
-                .BottomLength = GetTextToCharNew(text, position, separator)
-                .LstTop = GetTextToCharNew(text, position, separator)
-                .Nstiff = GetTextToCharNew(text, position, separator)
-                .ShapeType = GetTextToCharNew(text, position, separator)
-                .Tplate = GetTextToCharNew(text, position, separator)
-                .tStiff = GetTextToCharNew(text, position, separator)
-                .UsePlate = GetTextToCharNew(text, position, ";")
+                .HasStiffeners = UnitConversions.GetTextToCharNew(text, position, separator)
+                .PlateWidth = UnitConversions.GetTextToCharNew(text, position, separator)
+                .PlateDepth = UnitConversions.GetTextToCharNew(text, position, separator)
+                .Dstiff1 = UnitConversions.GetTextToCharNew(text, position, separator)
+                .BottomLength = UnitConversions.GetTextToCharNew(text, position, separator)
+                .LstTop = UnitConversions.GetTextToCharNew(text, position, separator)
+                .Nstiff = UnitConversions.GetTextToCharNew(text, position, separator)
+                .ShapeType = UnitConversions.GetTextToCharNew(text, position, separator)
+                .Tplate = UnitConversions.GetTextToCharNew(text, position, separator)
+                .tStiff = UnitConversions.GetTextToCharNew(text, position, separator)
+                .UsePlate = UnitConversions.GetTextToCharNew(text, position, ";")
             End With
         End Sub
 
@@ -83,13 +83,13 @@ Partial Module StrutModel
         End Function
         Public Sub StrutConnectionFromString(ByRef text As String, ByRef position As Integer, ByRef connector As StrutConnector2, ByRef separator As String, ByRef unitFactor As Double)
             With connector
-                .ID = GetTextToCharNew(text, position, separator)
-                .Width = GetTextToCharNew(text, position, separator)
-                .Depth = GetTextToCharNew(text, position, separator)
-                .Npl_Start = GetTextToCharNew(text, position, separator)
-                .Npl_Strut = GetTextToCharNew(text, position, separator)
-                .PlateThickness = GetTextToCharNew(text, position, separator)
-                .Type = GetTextToCharNew(text, position, ";")
+                .ID = UnitConversions.GetTextToCharNew(text, position, separator)
+                .Width = UnitConversions.GetTextToCharNew(text, position, separator)
+                .Depth = UnitConversions.GetTextToCharNew(text, position, separator)
+                .Npl_Start = UnitConversions.GetTextToCharNew(text, position, separator)
+                .Npl_Strut = UnitConversions.GetTextToCharNew(text, position, separator)
+                .PlateThickness = UnitConversions.GetTextToCharNew(text, position, separator)
+                .Type = UnitConversions.GetTextToCharNew(text, position, ";")
                 If .Npl_Strut = 0 Or .Npl_Start = 0 Then
                     .Npl_Strut = 2
                     .Npl_Start = 3

@@ -11,7 +11,7 @@ Partial Module Reports
         ''' </summary>
         Public Shared Function PileGroupStageSummaryResults(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As DesignSection = DesignSections(dsIndex)
+                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 ' Each section begins with a page break, so it always starts on a new page even
@@ -24,7 +24,7 @@ Partial Module Reports
                     .BorderWidth = 2
                     .Width = 600
                 End With
-                For Each ftg As Footing In ds.Footings
+                For Each ftg As FootingModule.Footing In ds.Footings
                     ' Write stage results without column result (use same procedure as pile cap resutls)
                     Dim Table(,) As String = ftg.RES.GenerateStageSummary(True, ds.ProjectInfo, True)
                     PageBuilder.addLine(0, "Pile cap: " & ftg.Name & " Stage Results:", SECTION_TEXT_FONT)
@@ -87,7 +87,7 @@ Partial Module Reports
         ''' </summary>
         Public Shared Function PileGroupLateralPileResultGraphs(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As DesignSection = DesignSections(dsIndex)
+                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 Dim y As Double
@@ -104,7 +104,7 @@ Partial Module Reports
                 ImageHeight = 350
                 Dim LoadCase As Boolean()
                 Dim j As Integer = DrawMyResults.GetUpperBound(0)
-                For Each ftg As Footing In ds.Footings
+                For Each ftg As FootingModule.Footing In ds.Footings
                     Dim AllPilesY As New List(Of Double)
                     AllPilesY = ftg.ListOfPileY()
                     If AllPilesY.Count > 0 Then
@@ -240,7 +240,7 @@ Partial Module Reports
         ''' </summary>
         Public Shared Function PileGroupPileCapDXcontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As DesignSection = DesignSections(dsIndex)
+                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 PageBuilder.addPageBreak()
@@ -251,7 +251,7 @@ Partial Module Reports
                 End With
 
                 Dim j As Integer = DrawMyResults.GetUpperBound(0)
-                For Each ftg As Footing In ds.Footings
+                For Each ftg As FootingModule.Footing In ds.Footings
                     For iStage As Integer = 0 To ftg.IsActive.GetUpperBound(0)
                         ' And does not short-circuit, so both ds.Stages and IsActive are indexed
                         ' for every stage. A stage is drawn only when it is marked for the report
@@ -275,7 +275,7 @@ Partial Module Reports
 
         Public Shared Function PileGroupPileCapDYcontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As DesignSection = DesignSections(dsIndex)
+                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 PageBuilder.addPageBreak()
@@ -286,7 +286,7 @@ Partial Module Reports
                 End With
 
                 Dim j As Integer = DrawMyResults.GetUpperBound(0)
-                For Each ftg As Footing In ds.Footings
+                For Each ftg As FootingModule.Footing In ds.Footings
                     For iStage As Integer = 0 To ftg.IsActive.GetUpperBound(0)
                         If ds.Stages(iStage).IncludeInReport = True And ftg.IsActive(iStage) = True Then
 
@@ -310,7 +310,7 @@ Partial Module Reports
         ''' </summary>
         Public Shared Function PileGroupPileCapDZcontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As DesignSection = DesignSections(dsIndex)
+                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 PageBuilder.addPageBreak()
@@ -321,7 +321,7 @@ Partial Module Reports
                 End With
 
                 Dim j As Integer = DrawMyResults.GetUpperBound(0)
-                For Each ftg As Footing In ds.Footings
+                For Each ftg As FootingModule.Footing In ds.Footings
                     For iStage As Integer = 0 To ftg.IsActive.GetUpperBound(0)
                         If ds.Stages(iStage).IncludeInReport = True And ftg.IsActive(iStage) = True Then
 
@@ -340,7 +340,7 @@ Partial Module Reports
         End Function
         Public Shared Function PileGroupPileCapShearVxxcontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As DesignSection = DesignSections(dsIndex)
+                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 PageBuilder.addPageBreak()
@@ -351,7 +351,7 @@ Partial Module Reports
                 End With
 
                 Dim j As Integer = DrawMyResults.GetUpperBound(0)
-                For Each ftg As Footing In ds.Footings
+                For Each ftg As FootingModule.Footing In ds.Footings
                     For iStage As Integer = 0 To ftg.IsActive.GetUpperBound(0)
                         If ds.Stages(iStage).IncludeInReport = True And ftg.IsActive(iStage) = True Then
 
@@ -371,7 +371,7 @@ Partial Module Reports
 
         Public Shared Function PileGroupPileCapShearVyycontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As DesignSection = DesignSections(dsIndex)
+                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 PageBuilder.addPageBreak()
@@ -382,7 +382,7 @@ Partial Module Reports
                 End With
 
                 Dim j As Integer = DrawMyResults.GetUpperBound(0)
-                For Each ftg As Footing In ds.Footings
+                For Each ftg As FootingModule.Footing In ds.Footings
                     For iStage As Integer = 0 To ftg.IsActive.GetUpperBound(0)
                         If ds.Stages(iStage).IncludeInReport = True And ftg.IsActive(iStage) = True Then
 
@@ -401,7 +401,7 @@ Partial Module Reports
         End Function
         Public Shared Function PileGroupPileCapMxxcontours(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim ds As DesignSection = DesignSections(dsIndex)
+                Dim ds As MOD_DesignSection.DesignSection = CountryLookup.DesignSections(dsIndex)
                 If ds.Footings.Count = 0 Then Return Nothing
                 Dim PageBuilder As New XtraReportBuilder()
                 PageBuilder.addPageBreak()
@@ -412,7 +412,7 @@ Partial Module Reports
                 End With
 
                 Dim j As Integer = DrawMyResults.GetUpperBound(0)
-                For Each ftg As Footing In ds.Footings
+                For Each ftg As FootingModule.Footing In ds.Footings
                     For iStage As Integer = 0 To ftg.IsActive.GetUpperBound(0)
                         If ds.Stages(iStage).IncludeInReport = True And ftg.IsActive(iStage) = True Then
 

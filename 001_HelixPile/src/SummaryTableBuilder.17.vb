@@ -5,9 +5,9 @@ Partial Module SummaryTableBuilder
 
         Dim i As Integer
         Try
-            For i = BinaryResources.GetInt(1) To DesignSections().GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                DesignSections(i).StackDiagramsTypeL = -1
-                DesignSections(i).StackDiagramsTypeR = BinaryResources.GetInt(0)
+            For i = BinaryResources.GetInt(1) To CountryLookup.DesignSections().GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
+                CountryLookup.DesignSections(i).StackDiagramsTypeL = -1
+                CountryLookup.DesignSections(i).StackDiagramsTypeR = BinaryResources.GetInt(0)
             Next i
         Catch ex As Exception
 

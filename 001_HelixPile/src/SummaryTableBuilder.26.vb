@@ -11,70 +11,70 @@ Partial Module SummaryTableBuilder
         Dim list As XmlNodeList
         Dim aNode As XmlNode
         Dim Oldversion As String = ""
-        list = ReturnXmlNodeList(aStr, SS.GeneralInfo, SS.TagGeneralInfo,
+        list = XmlStore.ReturnXmlNodeList(aStr, SS.GeneralInfo, SS.TagGeneralInfo,
                                 Oldversion)
         Dim aOldversion As Double
-        If Oldversion <> "" Then aOldversion = GetApplicationVersionToDouble(Oldversion)
+        If Oldversion <> "" Then aOldversion = UnitConversions.GetApplicationVersionToDouble(Oldversion)
 
-        Project3D.SptRecords.Clear()
-        Project3D.LoadTestRecords = Nothing
-        Project3D.GFRP_Materials.Clear()
+        CountryLookup.Project3D.SptRecords.Clear()
+        CountryLookup.Project3D.LoadTestRecords = Nothing
+        CountryLookup.Project3D.GFRP_Materials.Clear()
 
-        Dim DefaultTorqueFactors As TorqueFactorProfile
-        SptAnalysis.Analysis = New SPT_Bearing_Analysis(GeneralInfo())
+        Dim DefaultTorqueFactors As CodeTables.TorqueFactorProfile
+        SptAnalysis.Analysis = New SptAnalysis.SPT_Bearing_Analysis(GeneralInfo())
         CodeTables.PileHandler = New FactorTable
-        Call New CriterionSettings().SetDefaultCriteria(PileSettlementCriteria, Project3D.GeneralInfo.UnitSystem)
-        DefaultTorqueFactors = New TorqueFactorProfile
-        DefaultTorqueFactors.SetDefault(CodeTables.TorqueFactorProfiles, Project3D.GeneralInfo)
+        Call New CriterionSettings().SetDefaultCriteria(PileSettlementCriteria, CountryLookup.Project3D.GeneralInfo.UnitSystem)
+        DefaultTorqueFactors = New CodeTables.TorqueFactorProfile
+        DefaultTorqueFactors.SetDefault(CodeTables.TorqueFactorProfiles, CountryLookup.Project3D.GeneralInfo)
         For Each aNode In list
             For k As Integer = 0 To aNode.ChildNodes.Count - 1
                 Select Case aNode.ChildNodes(k).LocalName
                     Case SS.GeneralInfo
-                        ProjectInfoFromXML(aNode.ChildNodes(k).ChildNodes(0), Project3D.GeneralInfo)
+                        ProjectInfoFromXML(aNode.ChildNodes(k).ChildNodes(0), CountryLookup.Project3D.GeneralInfo)
                     Case SS.SoilsAndBorings, SS.Borings
-                        Boring.ReadBoringsFromXML(aNode.ChildNodes(k), Project3D.Borings)
+                        BoringHelpers.Boring.ReadBoringsFromXML(aNode.ChildNodes(k), CountryLookup.Project3D.Borings)
                     Case SS.Piles
-                        Call ReadHelicalSectionsFromXML(aNode.ChildNodes(k), Project3D.ExtraSettings)
+                        Call ReadHelicalSectionsFromXML(aNode.ChildNodes(k), CountryLookup.Project3D.ExtraSettings)
                     Case SS.NonHelicalSections
-                        Call ReadNonHelicalSectionsFromXML(aNode.ChildNodes(k), Project3D.NonHelicalSections)
+                        Call ReadNonHelicalSectionsFromXML(aNode.ChildNodes(k), CountryLookup.Project3D.NonHelicalSections)
                     Case SS.Soils
-                        Call ReadSoilsFromXML(aNode.ChildNodes(k), Project3D.Sleeves)
+                        Call EarthPressure.ReadSoilsFromXML(aNode.ChildNodes(k), CountryLookup.Project3D.Sleeves)
                     Case SS.TimeHist
-                        Call ReadTimeHistoriesFromXML(aNode.ChildNodes(k))
+                        Call EarthPressure.ReadTimeHistoriesFromXML(aNode.ChildNodes(k))
                     Case SS.DeckSections
                         Call ReadDeckSectionsFromXML(aNode.ChildNodes(k), DeckSections.sections)
                     Case SS.Concrete
-                        Call MaterialsFromXML(aNode.ChildNodes(k), Project3D.Concrete)
+                        Call MaterialsFromXML(aNode.ChildNodes(k), CountryLookup.Project3D.Concrete)
 
                     Case SS.RebarSteel
-                        Call MaterialsFromXML(aNode.ChildNodes(k), Project3D.RebarSteel)
-                        If Not Project3D.RebarSteel Is Nothing Then
-                            For i As Integer = 0 To Project3D.RebarSteel.GetUpperBound(0)
-                                If Project3D.RebarSteel(i).eru = MaterialUnitsSystem.Imperial Then Project3D.RebarSteel(i).eru = MaterialUnitsSystem.JuniorMetric
+                        Call MaterialsFromXML(aNode.ChildNodes(k), CountryLookup.Project3D.RebarSteel)
+                        If Not CountryLookup.Project3D.RebarSteel Is Nothing Then
+                            For i As Integer = 0 To CountryLookup.Project3D.RebarSteel.GetUpperBound(0)
+                                If CountryLookup.Project3D.RebarSteel(i).eru = MaterialUnitsSystem.Imperial Then CountryLookup.Project3D.RebarSteel(i).eru = MaterialUnitsSystem.JuniorMetric
                             Next
                         End If
 
                     Case SS.Materials
-                        Call MaterialsFromXML(aNode.ChildNodes(k), Project3D.Steel)
-                        If Not Project3D.Steel Is Nothing Then
-                            For i As Integer = 0 To Project3D.Steel.GetUpperBound(0)
-                                If Project3D.Steel(i).eru = MaterialUnitsSystem.Imperial Then Project3D.Steel(i).eru = MaterialUnitsSystem.JuniorMetric
+                        Call MaterialsFromXML(aNode.ChildNodes(k), CountryLookup.Project3D.Steel)
+                        If Not CountryLookup.Project3D.Steel Is Nothing Then
+                            For i As Integer = 0 To CountryLookup.Project3D.Steel.GetUpperBound(0)
+                                If CountryLookup.Project3D.Steel(i).eru = MaterialUnitsSystem.Imperial Then CountryLookup.Project3D.Steel(i).eru = MaterialUnitsSystem.JuniorMetric
                             Next
                         End If
 
                     Case SS.Timber
-                        Call MaterialsFromXML(aNode.ChildNodes(k), Project3D.StructuralMaterials)
+                        Call MaterialsFromXML(aNode.ChildNodes(k), CountryLookup.Project3D.StructuralMaterials)
                     Case SS.GFRP_Materials
-                        Call Laminate.ReadMaterialsFromXML(aNode.ChildNodes, Project3D.GFRP_Materials)
+                        Call Laminate.ReadMaterialsFromXML(aNode.ChildNodes, CountryLookup.Project3D.GFRP_Materials)
 
                     Case SS.DesignSections
-                        Call ReadAllDesignSectionsFromXML(aNode.ChildNodes(k), Project3D.DesignSections)
+                        Call ReadAllDesignSectionsFromXML(aNode.ChildNodes(k), CountryLookup.Project3D.DesignSections)
                     Case SetTagSectionBoringProps
-                        DesignSections(0).ReadAllSPTrecords(aNode.ChildNodes(k))
+                        CountryLookup.DesignSections(0).ReadAllSPTrecords(aNode.ChildNodes(k))
                     Case SetTagSectionBoringCPTProps
-                        DesignSections(0).ReadAllCPTrecords(aNode.ChildNodes(k))
+                        CountryLookup.DesignSections(0).ReadAllCPTrecords(aNode.ChildNodes(k))
                     Case SetTagSectionBoringDCPTProps
-                        DesignSections(0).ReadAllDCPrecords(aNode.ChildNodes(k))
+                        CountryLookup.DesignSections(0).ReadAllDCPrecords(aNode.ChildNodes(k))
                     Case SS.SPTbearingPile
                         Call SptAnalysis.Analysis.ReadFromXML(aNode.ChildNodes(k))
                     Case SS.PileSettlementCriteria
@@ -84,37 +84,37 @@ Partial Module SummaryTableBuilder
                         FRM_Reports.defaultTemplate.readXML(aNode.ChildNodes(k))
                         FRM_Reports.defaultTemplateInitialized = True
                     Case SS.LoadTestRecords
-                        DesignSections(0).ReadAllLoadTestRecords(aNode.ChildNodes(k), Project3D)
+                        CountryLookup.DesignSections(0).ReadAllLoadTestRecords(aNode.ChildNodes(k), CountryLookup.Project3D)
                     Case SS.LateralLoadTestRecords
-                        DesignSections(0).ReadAllLateralLoadTestRecords(aNode.ChildNodes(k), Project3D)
+                        CountryLookup.DesignSections(0).ReadAllLateralLoadTestRecords(aNode.ChildNodes(k), CountryLookup.Project3D)
                     Case SS.TorqueFactors
                         DefaultTorqueFactors.ReadInstallationFactorsFromXML(aNode.ChildNodes(k), CodeTables.TorqueFactorProfiles)
                     Case SS.SoilAxialResistances
                         CodeTables.PileHandler = New FactorTable
                         CodeTables.PileHandler.ReadFromXML(aNode.ChildNodes(k))
                     Case SS.PileAnalysisProfile
-                        AnalysisProfile.ReadProfilesFromXML(aNode.ChildNodes(k), PileAnalysisProfiles)
+                        AnalysisProfile.ReadProfilesFromXML(aNode.ChildNodes(k), PileProfileModule.PileAnalysisProfiles)
                     Case SS.Port_Facility
-                        Project3D.ReadToXML(aNode.ChildNodes(k).ChildNodes)
+                        CountryLookup.Project3D.ReadToXML(aNode.ChildNodes(k).ChildNodes)
 
                 End Select
             Next
         Next
-        SetUpAllDefaultRebars(Project3D.Rebars,
-                              Project3D.GeneralInfo, Project3D)
-        ResetDefaultMaterialsIfRequired(GeneralInfo().UnitSystem, Project3D)
+        SlabDesign.SetUpAllDefaultRebars(CountryLookup.Project3D.Rebars,
+                              CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D)
+        ResetDefaultMaterialsIfRequired(CountryLookup.GeneralInfo().UnitSystem, CountryLookup.Project3D)
 
-        If Project3D.GFRP_Materials Is Nothing Then
-            Laminate.SetStandardMaterials(Project3D.GFRP_Materials,
-                                             Project3D.GeneralInfo.UnitSystem)
+        If CountryLookup.Project3D.GFRP_Materials Is Nothing Then
+            Laminate.SetStandardMaterials(CountryLookup.Project3D.GFRP_Materials,
+                                             CountryLookup.Project3D.GeneralInfo.UnitSystem)
         Else
-            If Project3D.GFRP_Materials.Count = 0 Then Laminate.SetStandardMaterials(Project3D.GFRP_Materials,
-                                             Project3D.GeneralInfo.UnitSystem)
+            If CountryLookup.Project3D.GFRP_Materials.Count = 0 Then Laminate.SetStandardMaterials(CountryLookup.Project3D.GFRP_Materials,
+                                             CountryLookup.Project3D.GeneralInfo.UnitSystem)
         End If
-        If NonHelicalSections().Count = 0 Then NonHelicalSections().Add(New CircularConcreteSection(PileType.PSC))
-        If PileAnalysisProfiles.Count = 0 Then Call New AnalysisProfile(GeneralInfo()).SetDefaultProfiles(PileAnalysisProfiles, Project3D.GeneralInfo)
+        If CountryLookup.NonHelicalSections().Count = 0 Then CountryLookup.NonHelicalSections().Add(New CircularConcreteSection(PileType.PSC))
+        If PileProfileModule.PileAnalysisProfiles.Count = 0 Then Call New AnalysisProfile(CountryLookup.GeneralInfo()).SetDefaultProfiles(PileProfileModule.PileAnalysisProfiles, CountryLookup.Project3D.GeneralInfo)
 
-        For Each section As DesignSection In DesignSections()
+        For Each section As DesignSection In CountryLookup.DesignSections()
             For Each aH As PileRenderer In section.Anchors3
                 If aH.IsHelical Then
                     section.UpdateAllPlatePositions(True)
@@ -134,11 +134,11 @@ Partial Module SummaryTableBuilder
         Dim list As XmlNodeList
         Dim aNode As XmlNode
         Dim Oldversion As String = ""
-        list = ReturnXmlNodeList(aFileName, SS.SoilsAndBorings, SS.TagSoils_Borings, Oldversion)
-        If Oldversion <> "" Then Call GetApplicationVersionToDouble(Oldversion)
-        Dim Sec As ProjectInfo2 = Nothing
-        Dim aBorings As List(Of Boring) = New List(Of Boring)
-        Dim aSoils As List(Of SoilLayer2) = New List(Of SoilLayer2)
+        list = XmlStore.ReturnXmlNodeList(aFileName, SS.SoilsAndBorings, SS.TagSoils_Borings, Oldversion)
+        If Oldversion <> "" Then Call UnitConversions.GetApplicationVersionToDouble(Oldversion)
+        Dim Sec As ProjectInfoHelper.ProjectInfo2 = Nothing
+        Dim aBorings As List(Of BoringHelpers.Boring) = New List(Of BoringHelpers.Boring)
+        Dim aSoils As List(Of EarthPressure.SoilLayer2) = New List(Of EarthPressure.SoilLayer2)
 
         For Each aNode In list
             For k As Integer = 0 To aNode.ChildNodes.Count - 1
@@ -146,19 +146,19 @@ Partial Module SummaryTableBuilder
                     Case SS.GeneralInfo
                         ProjectInfoFromXML(aNode.ChildNodes(k).ChildNodes(0), Sec)
                     Case SS.SoilsAndBorings, SS.Borings
-                        Boring.ReadBoringsFromXML(aNode.ChildNodes(k), aBorings)
+                        BoringHelpers.Boring.ReadBoringsFromXML(aNode.ChildNodes(k), aBorings)
                     Case SS.Soils
-                        Call ReadSoilsFromXML(aNode.ChildNodes(k), aSoils)
+                        Call EarthPressure.ReadSoilsFromXML(aNode.ChildNodes(k), aSoils)
                 End Select
             Next
         Next
 
         'add new to old:
         If aProject.GeneralInfo.UnitSystem <> Sec.UnitSystem Then
-            Dim aConv As UnitConversion = DetermineUnitConvertor(Sec.UnitSystem, aProject.GeneralInfo.UnitSystem)
+            Dim aConv As UnitConversions.UnitConversion = UnitConversions.DetermineUnitConvertor(Sec.UnitSystem, aProject.GeneralInfo.UnitSystem)
 
             For Each [aS] In aSoils
-                If Not [aS] Is Nothing Then Call ModifyUnits_Soil([aS], aConv, True)
+                If Not [aS] Is Nothing Then Call EarthPressure.ModifyUnits_Soil([aS], aConv, True)
             Next
 
             For Each [aS] In aBorings
@@ -177,9 +177,9 @@ Partial Module SummaryTableBuilder
         End If
 
         If AddSoilsAndBoirngsToExistings Then
-            Boring.CopyList(aBorings, aProject.Borings, True)
-            SoilLayer2.CopyArray(aSoils, aProject.Sleeves, True, True)
-            SoilLayer2.TagCounter = SoilLayer2.GetMaxTagCounter(aProject.Sleeves)
+            BoringHelpers.Boring.CopyList(aBorings, aProject.Borings, True)
+            EarthPressure.SoilLayer2.CopyArray(aSoils, aProject.Sleeves, True, True)
+            EarthPressure.SoilLayer2.TagCounter = EarthPressure.SoilLayer2.GetMaxTagCounter(aProject.Sleeves)
             Dim lastBoring As Integer = aProject.Borings.Count - 1
             For Each aSec As DesignSection In aProject.DesignSections
                 aSec.BoringIndex = Math.Min(aSec.BoringIndex, lastBoring)
@@ -191,7 +191,7 @@ Partial Module SummaryTableBuilder
 
         Dim tagOffset As Integer = aProject.Sleeves.Count - 1
         For i As Integer = 1 To aSoils.Count - 1
-            aSoils(i).TAG = SoilLayer2.GetNextTag()
+            aSoils(i).TAG = EarthPressure.SoilLayer2.GetNextTag()
         Next
         aProject.Sleeves.AddRange(aSoils)
 

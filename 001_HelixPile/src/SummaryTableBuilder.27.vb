@@ -180,7 +180,7 @@ Partial Module SummaryTableBuilder
                     If Not b(j).Anchors3(j2).IsHelical Then
                         b(j).Anchors3(j2).oen.GeneralType = 1
                         b(j).Anchors3(j2).oen.Index = 0
-                        b(j).Anchors3(j2).oen.GeneratePlatePositions(True, Project3D.Footprints)
+                        b(j).Anchors3(j2).oen.GeneratePlatePositions(True, CountryLookup.Project3D.Footprints)
                     End If
                 Next
             Next
@@ -225,7 +225,7 @@ Partial Module SummaryTableBuilder
 
     Sub CheckASloadCombOldVersion(ByRef version As Double)
         If version <= BinaryResources.GetDouble(4067) Then
-            For Each section As DesignSection In Project3D.DesignSections
+            For Each section As DesignSection In CountryLookup.Project3D.DesignSections
                 For Each stage As StageListHelpers.StageSettings In section.Stages()
                     If stage.SoilCode_Index = BinaryResources.GetInt(81) Then
                         stage.SoilCode_Index = BinaryResources.GetInt(257)

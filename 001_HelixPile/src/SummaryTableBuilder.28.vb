@@ -68,7 +68,7 @@ Partial Module SummaryTableBuilder
             If UseUnits > 0 Then
                 If DB.GeneralInfo.UnitSystem <> UseUnits Then
 
-                    ModifyUnitsNew(DB.GeneralInfo.UnitSystem - 1, UseUnits - 1, MaterialTable, True, DB.DesignSections, True)
+                    UnitConversions.ModifyUnitsNew(DB.GeneralInfo.UnitSystem - 1, UseUnits - 1, MaterialTable, True, DB.DesignSections, True)
                 End If
             End If
         End If
@@ -80,8 +80,8 @@ Partial Module SummaryTableBuilder
                 DB.DesignSections(d).SizeStandard = UseCodeD
             Next
         End If
-        Call SetUpUSrebars(DB.Rebars, DB.GeneralInfo.UnitSystem)
-        Call SetUpMETRICrebars(DB.Rebars, DB.GeneralInfo.UnitSystem)
+        Call SlabDesign.SetUpUSrebars(DB.Rebars, DB.GeneralInfo.UnitSystem)
+        Call SlabDesign.SetUpMETRICrebars(DB.Rebars, DB.GeneralInfo.UnitSystem)
     End Sub
 
     Public Function Calculate_SZ3D_AtPointQuick(

@@ -16,7 +16,7 @@ Partial Module SummaryTableBuilder
             'default global values
             target.Geometry = source.ProjectInfo
             target.ProjectInfo = source.ProjectInfo
-            SetDefaultGlobal(target.GroundProfile, target.Geometry)
+            UnitConversions.SetDefaultGlobal(target.GroundProfile, target.Geometry)
             target.GroundProfile = source.GroundProfile
             target.OptionNoTension = source.OptionNoTension
             target.AngleFromY = source.AngleFromY
@@ -173,10 +173,10 @@ Partial Module SummaryTableBuilder
                     Catch ex As Exception
 
                     End Try
-                    CopyStage_Surfaces(source.Walls(w).Stages(bw), target.Walls(w).Stages(bw), False)
+                    UnitConversions.CopyStage_Surfaces(source.Walls(w).Stages(bw), target.Walls(w).Stages(bw), False)
 
                     'copy methods
-                    CopyStage_Methods(source.Walls(w).Stages(bw), target.Walls(w).Stages(bw), skipStageCodes, True, True)
+                    UnitConversions.CopyStage_Methods(source.Walls(w).Stages(bw), target.Walls(w).Stages(bw), skipStageCodes, True, True)
                     source.Walls(w).Stages(bw).WaterData.CopyTo(target.Walls(w).Stages(bw).WaterData, True, True)
                 Next bw
             Next w

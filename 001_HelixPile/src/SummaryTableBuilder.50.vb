@@ -241,7 +241,7 @@ Partial Module SummaryTableBuilder
                     'rotate out
                     RefBorings(BoringIndex).CopyTo(BoringAtX, False, False)
                     'adjust elevations
-                    BoringAtX.AdjustBoringForSurfaceElevation(Y_SurfaceGeneral(TipNo, x, Me, withinUserZone))
+                    BoringAtX.AdjustBoringForSurfaceElevation(SurfaceCalculations.Y_SurfaceGeneral(TipNo, x, Me, withinUserZone))
                 End If
             Else
                 SurfaceLines(0).GenerateEquivalentBoringAtX(TipNo, x, Me, BoringAtX, Lines, withinUserZone)
@@ -254,7 +254,7 @@ Partial Module SummaryTableBuilder
         Public Function BoringAtX(ByRef x As Double, ByRef TipNo As Integer, ByRef Lines As List(Of EarthPressure.SoilLayer2)) As BoringHelpers.Boring
             BoringAtX = New BoringHelpers.Boring(False, False)
             If UseCustomLineMode = False Then
-                Project3D.Borings(BoringIndex).CopyTo(BoringAtX, False, False)
+                CountryLookup.Project3D.Borings(BoringIndex).CopyTo(BoringAtX, False, False)
                 Dim Y0 As Double = Y_SurfaceNoWalls(TipNo, x, Stages(TipNo))
                 If BoringAtX.Nlayers = 1 Then
                     BoringAtX.Layers(1).EL = Y0
@@ -276,7 +276,7 @@ Partial Module SummaryTableBuilder
                     End If
                 Next
             Else
-                SurfaceLines(0).GenerateEquivalentBoringAtX(TipNo, x, Me, BoringAtX, Lines, Project3D)
+                SurfaceLines(0).GenerateEquivalentBoringAtX(TipNo, x, Me, BoringAtX, Lines, CountryLookup.Project3D)
             End If
 
             Return BoringAtX
@@ -362,15 +362,15 @@ Partial Module SummaryTableBuilder
             If Sm.UndrainedAnalysis Then
                 Dim sveInd As Integer = 0
                 If c.UpdateSuAtEveryStage Then sveInd = i
-                surf = Y_SurfaceGeneral(i, x, c)
+                surf = SurfaceCalculations.Y_SurfaceGeneral(i, x, c)
                 If Y <= surf Then
                     'calculate the water level
-                    wl = Water_EL(i, x, c, IpressureIndex)
+                    wl = FlowBoundaryHelpers.Water_EL(i, x, c, IpressureIndex)
                     'calculate pore pressure
                     If Y < wl Then
-                        u = Water_UatXYZ(i, c, x, Y, Y, c.ProjectInfo)
+                        u = FlowBoundaryHelpers.Water_UatXYZ(i, c, x, Y, Y, c.ProjectInfo)
                     End If
-                    pMsu = SVE(sveInd, x, Y, wl, u, R1, True, c.ProjectInfo.UnitSystem, StratExtraLines, c, False, c.UseCustomLineMode, mSS, False, Project3D)
+                    pMsu = SurfaceCalculations.SVE(sveInd, x, Y, wl, u, R1, True, c.ProjectInfo.UnitSystem, StratExtraLines, c, False, c.UseCustomLineMode, mSS, False, CountryLookup.Project3D)
 
                     If Lc.SoilType = 1 Then
                         Select Case Sm.UndrainedAnalysis
@@ -497,11 +497,11 @@ SVEnoLT:
             End Select
             For Each p As FootingModule.FootingPile In oPileCap.Piles
                 If p.Element.IsHelical Then
-                    p.Element.Pile.GeneratePlatePositions(True, Project3D.ExtraSettings)
+                    p.Element.Pile.GeneratePlatePositions(True, CountryLookup.Project3D.ExtraSettings)
                 End If
             Next
             oPileCap.BaseElevation = zpc
-            oPileCap.ResetPileXYZ(Project3D)
+            oPileCap.ResetPileXYZ(CountryLookup.Project3D)
 
             Return oPileCap
         End Function
@@ -519,15 +519,15 @@ SVEnoLT:
             p1.RedimStages(GetNumberOfStages, False)
             p1.Shape = 0
             If oPile.IsHelical Then
-                Db = HelicalAnchors(oPile.Index).Dp * ProjectInfo.Span
+                Db = ModMain.HelicalAnchors(oPile.Index).Dp * ProjectInfo.Span
             Else
-                Dim tmp = NonHelicalSections(oPile.Sections(0).NonHelicalIndex).Dp(0, oPile.Sections(0).PreviousSection, False)
+                Dim tmp = CountryLookup.NonHelicalSections(oPile.Sections(0).NonHelicalIndex).Dp(0, oPile.Sections(0).PreviousSection, False)
                 Db = tmp * ProjectInfo.Span
             End If
             hst = Db
             If oPile.IsHelical Then
-                For i As Integer = 0 To HelicalAnchors(oPile.Index).Helices.GetUpperBound(0)
-                    hst = Math.Max(hst, HelicalAnchors(oPile.Index).Helices(i).Dh * ProjectInfo.Span)
+                For i As Integer = 0 To CountryLookup.HelicalAnchors(oPile.Index).Helices.GetUpperBound(0)
+                    hst = Math.Max(hst, CountryLookup.HelicalAnchors(oPile.Index).Helices(i).Dh * ProjectInfo.Span)
                 Next
             End If
             hs = Math.Round(spacing * hst, 3)

@@ -408,8 +408,8 @@ nextElement:
         End Sub
 
         Public Function SVE_DS(ByVal WallInd As Integer, ByVal y1 As Double, ByVal y2 As Double, ByRef sod As BoringHelpers.Boring, ByVal UnitWeightOfWater As Boolean, ByRef Graph As List(Of EarthPressure.SoilLayer2), ByRef BU_DS As DesignSection, ByRef LayersOnly As Boolean, ByRef MySoilAtXYZ As SoilCodeDefaults.SoilCodeSet, ByRef Is2D As Boolean, ByRef USdsh() As SectionModule.ConcreteSection, ByRef MyResults As CountryLookup.ProjectModel, Optional ByRef s2 As Double = 0.0#) As Double
-            Dim s1 As Double = Water_EL(WallInd, y1, BU_DS, 0, BU_DS.Walls(0).Stages(WallInd))
-            s2 = Water_UatXYZ(WallInd, BU_DS, y1, y2, 0.0#, BU_DS.ProjectInfo)
+            Dim s1 As Double = FlowBoundaryHelpers.Water_EL(WallInd, y1, BU_DS, 0, BU_DS.Walls(0).Stages(WallInd))
+            s2 = FlowBoundaryHelpers.Water_UatXYZ(WallInd, BU_DS, y1, y2, 0.0#, BU_DS.ProjectInfo)
             SVE_DS = SurfaceCalculations.SVE(USdsh, WallInd, y1, y2, s1, s2, sod, UnitWeightOfWater, BU_DS.ProjectInfo.UnitSystem, Graph, Me, LayersOnly, UseCustomLineMode, MySoilAtXYZ, Is2D, MyResults)
         End Function
 
@@ -427,7 +427,7 @@ nextElement:
         End Sub
 
         Public Function SVE_FEM(ByRef i As Int32, ByRef y1 As Double, ByRef y2 As Double, ByRef USdsh() As SectionModule.ConcreteSection, ByRef MyResults As CountryLookup.ProjectModel) As Double
-            Dim s1 As Double = Water_EL(i, y1, Me, 0, Walls(0).Stages(i))
+            Dim s1 As Double = FlowBoundaryHelpers.Water_EL(i, y1, Me, 0, Walls(0).Stages(i))
             Dim s2 As Double = Max(0.0#, (s1 - y2) * Walls(0).GroundWater.g * ProjectInfo.v)
             Return SurfaceCalculations.SVE(MyResults.Slabs, i, y1, y2, s1, s2, MyResults.Borings(BoringIndex), True, ProjectInfo.UnitSystem, MyResults.Sleeves, Me, False, UseCustomLineMode, SoilCodeDefaults.Columns(0), False, MyResults)
         End Function

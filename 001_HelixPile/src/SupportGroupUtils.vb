@@ -22,8 +22,8 @@ Module SupportGroupUtils
         Public Sub New(Optional ByVal GetUniqueTAG As Boolean = False)
             Items = New List(Of SupportElement)
             CATEGORY = ZeroValue
-            Nmin = New Node(False)
-            Nmax = New Node(False)
+            Nmin = New NodeTools.Node(False)
+            Nmax = New NodeTools.Node(False)
             If GetUniqueTAG Then
                 TAG = GetNextTag()
             End If

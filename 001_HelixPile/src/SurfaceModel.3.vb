@@ -41,18 +41,18 @@ Partial Module SurfaceModel
             wn.WriteElementString("ForceZfix", ForceZfix)
             wn.WriteElementString("ForceZvar", ForceZvar)
             wn.WriteElementString("ForceZper", ForceZper)
-            WriteIntegerArrayToXML(wn, "NFIX", NFIX, "item")
-            WriteIntegerArrayToXML(wn, "NVAR", NVAR, "item")
+            XmlStore.WriteIntegerArrayToXML(wn, "NFIX", NFIX, "item")
+            XmlStore.WriteIntegerArrayToXML(wn, "NVAR", NVAR, "item")
             wn.WriteElementString("Z", Z)
             wn.WriteElementString("Zper", Zper)
             wn.WriteElementString("Zfix", Zfix)
             wn.WriteElementString("Zvar", Zvar)
             wn.WriteElementString("Type", Type)
             wn.WriteElementString("Color", MyColor.ToArgb)
-            WriteBooleanArrayToXM(wn, "Active", IsActive, "item")
+            XmlStore.WriteBooleanArrayToXM(wn, "Active", IsActive, "item")
 
 
-            WriteDoubleArrayToXM(wn, "Zuser", Zuser, "item")
+            XmlStore.WriteDoubleArrayToXM(wn, "Zuser", Zuser, "item")
             wn.WriteElementString("UserZ", UserZ)
             wn.WriteElementString("UseWallOffset", UseWallOffset)
             wn.WriteElementString("WP_Index", WP_Index)
@@ -100,9 +100,9 @@ Partial Module SurfaceModel
                     Case "ForceZper"
                         ForceZper = node.InnerText
                     Case "NFIX"
-                        ReadIntegerArrayFromXML(node, NFIX)
+                        XmlStore.ReadIntegerArrayFromXML(node, NFIX)
                     Case "NVAR"
-                        ReadIntegerArrayFromXML(node, NVAR)
+                        XmlStore.ReadIntegerArrayFromXML(node, NVAR)
                     Case "Z"
                         Z = node.InnerText
                     Case "Zper"
@@ -118,9 +118,9 @@ Partial Module SurfaceModel
                     Case "Color"
                         MyColor = Drawing.Color.FromArgb(node.InnerText)
                     Case "Active"
-                        ReadBooleanArrayFromXML(node, IsActive)
+                        XmlStore.ReadBooleanArrayFromXML(node, IsActive)
                     Case "Zuser"
-                        ReadDoubleArrayFromXML(node, Zuser)
+                        XmlStore.ReadDoubleArrayFromXML(node, Zuser)
                     Case "UserZ"
                         UserZ = node.InnerText
                     Case "UseWallOffset"

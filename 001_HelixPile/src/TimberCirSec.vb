@@ -33,11 +33,11 @@ Friend Class TimberCirSec
     Public Overrides Function CheckMaterialIndexes()
         ' This only caps the index at the top of the Timber array; a negative index is left
         ' unchanged.
-        TimberId = Math.Min(TimberId, Timber.GetUpperBound(0))
+        TimberId = Math.Min(TimberId, ModMain.Timber.GetUpperBound(0))
     End Function
 
     Public Overrides Function getE()
-        Return Timber(TimberId).E
+        Return ModMain.Timber(TimberId).E
     End Function
 
     Public Overrides Function getI(Optional ByVal percentage As Single = 1,
@@ -51,7 +51,7 @@ Friend Class TimberCirSec
         If Not isNonPrismatic Then
             Return Ieq
         Else
-            Dim DD As Single = CType(percentage * (D - NonHelicalSections(previousSectionId).getD) + NonHelicalSections(previousSectionId).getD, Single)
+            Dim DD As Single = CType(percentage * (D - CountryLookup.NonHelicalSections(previousSectionId).getD) + CountryLookup.NonHelicalSections(previousSectionId).getD, Single)
             Return Math.PI * DD ^ 4 / 64
         End If
 
@@ -68,7 +68,7 @@ Friend Class TimberCirSec
         If Not isNonPrismatic Then
             Return Aeq
         Else
-            Dim DD As Single = CType(percentage * (D - NonHelicalSections(previousSectionId).getD) + NonHelicalSections(previousSectionId).getD, Single)
+            Dim DD As Single = CType(percentage * (D - CountryLookup.NonHelicalSections(previousSectionId).getD) + CountryLookup.NonHelicalSections(previousSectionId).getD, Single)
             Return Math.PI * DD ^ 2 / 4
 
         End If
@@ -82,7 +82,7 @@ Friend Class TimberCirSec
         If Not isNonPrismatic Then
             Return Aeq
         Else
-            Dim DD As Single = CType(percentage * (D - NonHelicalSections(previousSectionId).getD) + NonHelicalSections(previousSectionId).getD, Single)
+            Dim DD As Single = CType(percentage * (D - CountryLookup.NonHelicalSections(previousSectionId).getD) + CountryLookup.NonHelicalSections(previousSectionId).getD, Single)
             Return Math.PI * DD ^ 2 / 4
 
         End If
@@ -99,7 +99,7 @@ Friend Class TimberCirSec
             ' segment length. For example, previous D 14, this D 12 and ConvLD*Li = 100 give
             ' atan(1/100) ≈ 0.573 degrees. The angle is positive when the previous section is
             ' wider.
-            Return 180 / Math.PI * Math.Atan((NonHelicalSections(previousSectionid).getD - Me.D) / 2 / (GeneralInfo.ConvLD * Li))
+            Return 180 / Math.PI * Math.Atan((CountryLookup.NonHelicalSections(previousSectionid).getD - Me.D) / 2 / (MOD_3D_Project.GeneralInfo.ConvLD * Li))
         Else
             Return 0
         End If
@@ -122,7 +122,7 @@ Friend Class TimberCirSec
     Public Function getMass()
         ' This is the full-D area times the timber-to-water unit-weight ratio. It ignores taper,
         ' and its scale is set by ConvG.
-        Return (Math.PI * D ^ 2 / 4) * Timber(TimberId).g / (DesignSections(0).Water.g * DesignSections(0).ProjectInfo.ConvG)
+        Return (Math.PI * D ^ 2 / 4) * ModMain.Timber(TimberId).g / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG)
     End Function
 
     Public Overrides Function getExternalMaterial()
@@ -132,14 +132,14 @@ Friend Class TimberCirSec
     'helix shapes change grapchis only when percentage<>1
     Public Overrides Function getD(Optional ByVal percentage As Single = 1, Optional ByVal previousSectionId As Integer = 0, Optional ByVal isNonPrismatic As Boolean = False)
         If isNonPrismatic Then
-            Return CType(percentage * (D - NonHelicalSections(previousSectionId).getD) + NonHelicalSections(previousSectionId).getD, Single)
+            Return CType(percentage * (D - CountryLookup.NonHelicalSections(previousSectionId).getD) + CountryLookup.NonHelicalSections(previousSectionId).getD, Single)
         Else
             Return D
         End If
     End Function
 
     Public Overrides Function getDside(Optional ByVal percentage As Single = 1, Optional ByVal previousSectionId As Integer = 0, Optional ByVal ISNONPRISMATIC As Boolean = False)
-        If ISNONPRISMATIC Then Return CType(percentage * (D - NonHelicalSections(previousSectionId).getD) + NonHelicalSections(previousSectionId).getD, Single)
+        If ISNONPRISMATIC Then Return CType(percentage * (D - CountryLookup.NonHelicalSections(previousSectionId).getD) + CountryLookup.NonHelicalSections(previousSectionId).getD, Single)
         Return D
     End Function
     Public Function getDsideWiz(ByRef nonhelicalsections As List(Of Object), Optional ByVal percentage As Single = 1, Optional ByVal previousSectionId As Integer = 0, Optional ByVal ISNONPRISMATIC As Boolean = False)
@@ -153,7 +153,7 @@ Friend Class TimberCirSec
     Public Overrides Function getPerimeter(Optional ByVal percentage As Single = 1, Optional ByVal previousSectionId As Integer = 0, Optional ByVal isNonPrismatic As Boolean = False)
         Dim p As Single = Math.PI * D
         If isNonPrismatic Then
-            Dim DD As Single = CType(percentage * (D - NonHelicalSections(previousSectionId).getD) + NonHelicalSections(previousSectionId).getD, Single)
+            Dim DD As Single = CType(percentage * (D - CountryLookup.NonHelicalSections(previousSectionId).getD) + CountryLookup.NonHelicalSections(previousSectionId).getD, Single)
 
             Return Math.PI * DD
         End If
@@ -195,9 +195,9 @@ Friend Class TimberCirSec
         If isNonPrismatic Then
             ' A tapered side view also needs the previous diameter, converted with the same ConvDX
             ' as D.
-            SideGraphics.inputDrawdata(Lall, DL, Li, D * GeneralInfo.ConvDX, pointofAxis, scaleX, scaleY, True, NonHelicalSections(previousSectionId).getD * GeneralInfo.ConvDX)
+            SideGraphics.inputDrawdata(Lall, DL, Li, D * MOD_3D_Project.GeneralInfo.ConvDX, pointofAxis, scaleX, scaleY, True, CountryLookup.NonHelicalSections(previousSectionId).getD * MOD_3D_Project.GeneralInfo.ConvDX)
         Else
-            SideGraphics.inputDrawdata(Lall, DL, Li, D * GeneralInfo.ConvDX, pointofAxis, scaleX, scaleY, False)
+            SideGraphics.inputDrawdata(Lall, DL, Li, D * MOD_3D_Project.GeneralInfo.ConvDX, pointofAxis, scaleX, scaleY, False)
         End If
 
         SideGraphics.draw()
@@ -208,7 +208,7 @@ Friend Class TimberCirSec
         x.WriteStartElement("NonHelicalSection")
         x.WriteAttributeString("ID", ID)
         x.WriteElementString("SectionType", SectionType)
-        x.WriteElementString("UnitSystem", Project3D.GeneralInfo.UnitSystem)
+        x.WriteElementString("UnitSystem", CountryLookup.Project3D.GeneralInfo.UnitSystem)
         x.WriteElementString("Name", Name) 'string
         x.WriteElementString("D", D)
         x.WriteElementString("Ieq", Ieq)
@@ -297,7 +297,7 @@ Friend Class TimberCirSec
         ElseIf Type = 2 Then
             out = "Section Dimensions"
         ElseIf Type = 3 Then
-            out = "D=" & D & GeneralInfo.UnitD
+            out = "D=" & D & MOD_3D_Project.GeneralInfo.UnitD
         End If
         Return out
     End Function
@@ -327,7 +327,7 @@ Friend Class TimberCirSec
     Function SectionVertices(xc, yc, zc, thetax, thetay, thetaz)
         'construct the vertices
         Dim vertices(numVertex - 1) As Single
-        Dim aDiameter As Double = D * GeneralInfo.ConvDX
+        Dim aDiameter As Double = D * MOD_3D_Project.GeneralInfo.ConvDX
         ' 32 rim points at angles i/32 of a full turn. Point 32 sits at 2*pi, the same place as
         ' angle 0. Index 32 (floats 96..98) is the centre, giving 33 points = numVertex/3.
         For i As Integer = 1 To 32
@@ -427,7 +427,7 @@ Friend Class TimberCirSec
         Dim vertices(numVertex - 1) As Single
         ' Adding offset/2 to the diameter grows the radius by offset/4. This keeps the wire ring
         ' just outside the filled section.
-        Dim aDiameter As Double = D * GeneralInfo.ConvDX + offset / 2 'so that it is separate from the section
+        Dim aDiameter As Double = D * MOD_3D_Project.GeneralInfo.ConvDX + offset / 2 'so that it is separate from the section
         For i As Integer = 1 To 32
             vertices(3 * (i - 1)) = xc + (aDiameter / 2 * Math.Cos(i / 32 * 2 * Math.PI))
             vertices(3 * (i - 1) + 1) = yc + (aDiameter / 2 * Math.Sin(i / 32 * 2 * Math.PI))

@@ -32,19 +32,19 @@ Friend Class TimberLaggingSection
         SetInitialProperties()
     End Sub
     Public Overloads Sub SetInitialProperties()
-        If Project3D.GeneralInfo.UnitSystem >= 3 Then
+        If CountryLookup.Project3D.GeneralInfo.UnitSystem >= 3 Then
             HasLagging = False
-            GetSteelBeamFromDataBaseNew("HEA240 GRADE 43", Me.SteelBeam.SteelSection, UnitConversions.IsDesignMode, Project3D.GeneralInfo.UnitSystem, False)
+            GetSteelBeamFromDataBaseNew("HEA240 GRADE 43", Me.SteelBeam.SteelSection, UnitConversions.IsDesignMode, CountryLookup.Project3D.GeneralInfo.UnitSystem, False)
             SteelBeam.SteelSection.Type = 0
             SteelBeam.CentroidX = 60
             SteelBeam.SteelSection.Rotation = 180
 
-            Me.LiningDetail.Thickness = Math.Round(Project3D.GeneralInfo.Scale / 92, 2)
-            Me.LiningDetail.Name = Me.LiningDetail.Thickness & Project3D.GeneralInfo.Panel & "/92"
-            Srib = Project3D.GeneralInfo.Scale
+            Me.LiningDetail.Thickness = Math.Round(CountryLookup.Project3D.GeneralInfo.Scale / 92, 2)
+            Me.LiningDetail.Name = Me.LiningDetail.Thickness & CountryLookup.Project3D.GeneralInfo.Panel & "/92"
+            Srib = CountryLookup.Project3D.GeneralInfo.Scale
             Me.SpanLengthB = 239
         Else
-            GetSteelBeamFromDataBaseNew("HEA240 GRADE 43", Me.SteelBeam.SteelSection, UnitConversions.IsDesignMode, Project3D.GeneralInfo.UnitSystem, False)
+            GetSteelBeamFromDataBaseNew("HEA240 GRADE 43", Me.SteelBeam.SteelSection, UnitConversions.IsDesignMode, CountryLookup.Project3D.GeneralInfo.UnitSystem, False)
             SteelBeam.SteelSection.Type = 0
             SteelBeam.CentroidX = 2
             SteelBeam.SteelSection.Rotation = 180
@@ -54,7 +54,7 @@ Friend Class TimberLaggingSection
             Me.SpanLengthB = 92
         End If
         Styp = Srib
-        Me.LiningDetail.SetProperties(Project3D.GeneralInfo, Project3D.bu(0))
+        Me.LiningDetail.SetProperties(CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D.bu(0))
         Me.calculateStyp()
         Me.CalculatePropertieS()
     End Sub
@@ -146,7 +146,7 @@ Friend Class TimberLaggingSection
         ModifyUnits_SteelPositioned(SteelBeam, U, DoRound)
         Me.Srib *= U.D
         LiningDetail.ModifyUnits(U, DoRound)
-        Me.CalculatePropertiesConv(U, infoNew, Project3D.Concrete, Project3D.Steel)
+        Me.CalculatePropertiesConv(U, infoNew, CountryLookup.Project3D.Concrete, CountryLookup.Project3D.Steel)
     End Sub
     Overloads Sub ModifyUnits_SteelPositioned(ByRef beam As PositionedSteelBeam, ByRef units As UnitConversions.UnitConversion, ByRef doRound As Boolean)
         beam.CentroidX *= units.D
@@ -174,30 +174,30 @@ Friend Class TimberLaggingSection
         HeightEq = CalculateH() * NF.Span
     End Sub
     Overrides Sub CalculatePropertieS()
-        timberribid = Math.Min(Project3D.Steel.GetUpperBound(0), timberribid)
-        ElasticModulusEq = Project3D.Steel(timberribid).ElasticModulus * Project3D.GeneralInfo.Spacing / (Project3D.GeneralInfo.Span ^ 2)
+        timberribid = Math.Min(CountryLookup.Project3D.Steel.GetUpperBound(0), timberribid)
+        ElasticModulusEq = CountryLookup.Project3D.Steel(timberribid).ElasticModulus * CountryLookup.Project3D.GeneralInfo.Spacing / (CountryLookup.Project3D.GeneralInfo.Span ^ 2)
 
-        AreaEq = CalculateA(Project3D.Steel) * (Project3D.GeneralInfo.Span ^ 2)
-        InertiaEq = CalculateI(Project3D.Steel, Project3D.Concrete) * (Project3D.GeneralInfo.Span ^ 4)
-        HeightEq = CalculateH() * Project3D.GeneralInfo.Span
-        SectionModulusEq = CalculateW(Project3D.Steel) * (Project3D.GeneralInfo.Span ^ 2)
+        AreaEq = CalculateA(CountryLookup.Project3D.Steel) * (CountryLookup.Project3D.GeneralInfo.Span ^ 2)
+        InertiaEq = CalculateI(CountryLookup.Project3D.Steel, CountryLookup.Project3D.Concrete) * (CountryLookup.Project3D.GeneralInfo.Span ^ 4)
+        HeightEq = CalculateH() * CountryLookup.Project3D.GeneralInfo.Span
+        SectionModulusEq = CalculateW(CountryLookup.Project3D.Steel) * (CountryLookup.Project3D.GeneralInfo.Span ^ 2)
     End Sub
     Public Function CalculateH()
         Return Me.SteelBeam.SteelSection.D
     End Function
     Public Function CalculateAConv(ByRef ni As ProjectInfoHelper.ProjectInfo2, ByRef materials As MaterialRoutines.Material()) As Object
         If Me.timberribid = -1 Then Me.timberribid = 0
-        Return Me.SteelBeam.SteelSection.A / (Srib * Project3D.GeneralInfo.Span)
+        Return Me.SteelBeam.SteelSection.A / (Srib * CountryLookup.Project3D.GeneralInfo.Span)
     End Function
     Function CalculateA(ByRef materials As MaterialRoutines.Material()) As Object
         If Me.timberribid = -1 Then Me.timberribid = 0
-        Return Me.SteelBeam.SteelSection.A / (Srib * Project3D.GeneralInfo.Span)
+        Return Me.SteelBeam.SteelSection.A / (Srib * CountryLookup.Project3D.GeneralInfo.Span)
     End Function
     Function CalculateW(ByRef materials As MaterialRoutines.Material()) As Object
         Dim r As Double
         If Me.HasLagging Then r += 0
         If Me.timberribid = -1 Then Me.timberribid = 0
-        r += Me.SteelBeam.SteelSection.A / (Srib * Project3D.GeneralInfo.Span) * materials(timberribid).UnitWeight
+        r += Me.SteelBeam.SteelSection.A / (Srib * CountryLookup.Project3D.GeneralInfo.Span) * materials(timberribid).UnitWeight
         Return r
     End Function
     Public Function CalculateIConv(ByRef ni As ProjectInfoHelper.ProjectInfo2, ByRef materials As MaterialRoutines.Material()) As Object
@@ -207,7 +207,7 @@ Friend Class TimberLaggingSection
     End Function
     Function CalculateI(ByRef materials As MaterialRoutines.Material(), ByRef cl As MaterialRoutines.Material()) As Object
         Dim r As Double
-        r += Me.SteelBeam.SteelSection.Ixx / (Srib * Project3D.GeneralInfo.Span)
+        r += Me.SteelBeam.SteelSection.Ixx / (Srib * CountryLookup.Project3D.GeneralInfo.Span)
         Return r
     End Function
     Friend Overrides Function getconcreteSection() As SectionModule.ConcreteSection
@@ -250,7 +250,7 @@ Friend Class TimberLaggingSection
         sectionGraphics.drawSteelBeam(Me.SteelBeam, Brushes.Red, Pens.Black, s, s, 8, 8)
         sectionGraphics.drawSteelBeam(Me.SteelBeam, Brushes.Red, Pens.Black, s, s, 8, -Srib)
 
-        sectionGraphics.drawVertDim(v2, -Srib, v2, 0, Srib & Project3D.GeneralInfo.Finish, 85 / s, s)
+        sectionGraphics.drawVertDim(v2, -Srib, v2, 0, Srib & CountryLookup.Project3D.GeneralInfo.Finish, 85 / s, s)
         sectionGraphics.RenderInPicture(target)
 
 

@@ -59,9 +59,9 @@ Module GasketModule
 
         Public Shared Function GetFromXMLfile(ByRef FilePath As String) As TunnelGasket
 
-            IsCalculated = False
+            UnitConversions.IsCalculated = False
             Dim XMLn As String = FilePath.Substring(0, FilePath.Length - BinaryResources.GetInt(16))
-            Dim NL As Xml.XmlNodeList = ReturnXmlNodeList(FilePath, "TunnelGaskets")
+            Dim NL As Xml.XmlNodeList = XmlStore.ReturnXmlNodeList(FilePath, "TunnelGaskets")
             Dim TG As TunnelGasket = Nothing
             Dim U As Integer
             For Each xn As Xml.XmlNode In NL
@@ -70,9 +70,9 @@ Module GasketModule
                     TG = New TunnelGasket(False)
                     TG.ReadXML(xn.ChildNodes, U)
 
-                    If U <> Project3D.GeneralInfo.UnitSystem Then
-                        Dim Ux = DetermineUnitConvertor(U, Project3D.GeneralInfo.UnitSystem)
-                        TG.ModifyUnits(Ux, True, Project3D.GeneralInfo.UnitSystem, U)
+                    If U <> CountryLookup.Project3D.GeneralInfo.UnitSystem Then
+                        Dim Ux = UnitConversions.DetermineUnitConvertor(U, CountryLookup.Project3D.GeneralInfo.UnitSystem)
+                        TG.ModifyUnits(Ux, True, CountryLookup.Project3D.GeneralInfo.UnitSystem, U)
                     End If
 
                 End If
@@ -85,7 +85,7 @@ Module GasketModule
             w.WriteStartElement(GENNAME)
             w.WriteAttributeString("ID", ID)
             w.WriteElementString("Name", Name)
-            w.WriteElementString("UnitSystem", Project3D.GeneralInfo.UnitSystem)
+            w.WriteElementString("UnitSystem", CountryLookup.Project3D.GeneralInfo.UnitSystem)
             w.WriteElementString("Manufacturer", Manufacturer)
             w.WriteElementString("okx", Model)
             w.WriteElementString("describe", describe)
@@ -148,97 +148,97 @@ Module GasketModule
 
             Dim GDiagr As New GasketDiagram()
             GDiagr.Position = BinaryResources.GetDouble(8)
-            GDiagr.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(87)})
-            GDiagr.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(372)})
-            GDiagr.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(1048)})
-            GDiagr.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(96)})
-            GDiagr.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(690)})
+            GDiagr.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(87)})
+            GDiagr.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(372)})
+            GDiagr.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(1048)})
+            GDiagr.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(96)})
+            GDiagr.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(690)})
             WaterTightnessDiagrams.Add(GDiagr)
 
             Dim GDiagr2 As New GasketDiagram()
             GDiagr2.Position = BinaryResources.GetDouble(60)
-            GDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(117)})
-            GDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(115)})
-            GDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(1034)})
-            GDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(370)})
-            GDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(245)})
+            GDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(117)})
+            GDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(115)})
+            GDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(1034)})
+            GDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(370)})
+            GDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(245)})
             WaterTightnessDiagrams.Add(GDiagr2)
 
             Dim GDiagr3 As New GasketDiagram()
             GDiagr3.Position = BinaryResources.GetDouble(85)
-            GDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(458)})
-            GDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(3147)})
-            GDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(97)})
-            GDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(3148)})
-            GDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(60)})
+            GDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(458)})
+            GDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(3147)})
+            GDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(97)})
+            GDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(3148)})
+            GDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(60)})
             WaterTightnessDiagrams.Add(GDiagr3)
 
             Dim GDiagr4 As New GasketDiagram()
             GDiagr4.Position = BinaryResources.GetDouble(96)
-            GDiagr4.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(309)})
-            GDiagr4.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(2875)})
-            GDiagr4.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(368)})
-            GDiagr4.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(245)})
-            GDiagr4.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(15)})
+            GDiagr4.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(309)})
+            GDiagr4.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(2875)})
+            GDiagr4.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(368)})
+            GDiagr4.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(245)})
+            GDiagr4.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(15)})
             WaterTightnessDiagrams.Add(GDiagr4)
 
             Dim GapDiagr1 As New GasketDiagram()
             GapDiagr1.Position = BinaryResources.GetDouble(8)
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(8)})
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(9), .Y = BinaryResources.GetDouble(239)})
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(43)})
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(43), .Y = BinaryResources.GetDouble(358)})
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(245)})
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(60), .Y = BinaryResources.GetDouble(690)})
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(3149)})
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(94), .Y = BinaryResources.GetDouble(370)})
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(93), .Y = BinaryResources.GetDouble(3150)})
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(690), .Y = BinaryResources.GetDouble(3151)})
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(831)})
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(127), .Y = BinaryResources.GetDouble(326)})
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(95), .Y = BinaryResources.GetDouble(2875)})
-            GapDiagr1.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(1022), .Y = BinaryResources.GetDouble(371)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(8)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(9), .Y = BinaryResources.GetDouble(239)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(43)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(43), .Y = BinaryResources.GetDouble(358)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(245)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(60), .Y = BinaryResources.GetDouble(690)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(3149)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(94), .Y = BinaryResources.GetDouble(370)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(93), .Y = BinaryResources.GetDouble(3150)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(690), .Y = BinaryResources.GetDouble(3151)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(831)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(127), .Y = BinaryResources.GetDouble(326)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(95), .Y = BinaryResources.GetDouble(2875)})
+            GapDiagr1.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(1022), .Y = BinaryResources.GetDouble(371)})
             GapDiagrams.Add(GapDiagr1)
 
             Dim GapDiagr2 As New GasketDiagram()
             GapDiagr2.Position = BinaryResources.GetDouble(60)
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(8)})
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(9), .Y = BinaryResources.GetDouble(83)})
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(890)})
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(43), .Y = BinaryResources.GetDouble(643)})
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(3152)})
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(60), .Y = BinaryResources.GetDouble(94)})
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(3153)})
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(94), .Y = BinaryResources.GetDouble(864)})
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(93), .Y = BinaryResources.GetDouble(85)})
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(690), .Y = BinaryResources.GetDouble(3154)})
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(126)})
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(127), .Y = BinaryResources.GetDouble(3155)})
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(95), .Y = BinaryResources.GetDouble(3156)})
-            GapDiagr2.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(1022), .Y = BinaryResources.GetDouble(3157)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(8)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(9), .Y = BinaryResources.GetDouble(83)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(890)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(43), .Y = BinaryResources.GetDouble(643)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(3152)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(60), .Y = BinaryResources.GetDouble(94)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(3153)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(94), .Y = BinaryResources.GetDouble(864)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(93), .Y = BinaryResources.GetDouble(85)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(690), .Y = BinaryResources.GetDouble(3154)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(126)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(127), .Y = BinaryResources.GetDouble(3155)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(95), .Y = BinaryResources.GetDouble(3156)})
+            GapDiagr2.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(1022), .Y = BinaryResources.GetDouble(3157)})
             GapDiagrams.Add(GapDiagr2)
 
             Dim GapDiagr3 As New GasketDiagram()
             GapDiagr3.Position = BinaryResources.GetDouble(85)
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(8)})
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(9), .Y = BinaryResources.GetDouble(102)})
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(239)})
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(43), .Y = BinaryResources.GetDouble(890)})
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(100)})
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(60), .Y = BinaryResources.GetDouble(3130)})
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(503)})
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(94), .Y = BinaryResources.GetDouble(60)})
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(93), .Y = BinaryResources.GetDouble(3158)})
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(690), .Y = BinaryResources.GetDouble(245)})
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(1658)})
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(127), .Y = BinaryResources.GetDouble(1022)})
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(95), .Y = BinaryResources.GetDouble(377)})
-            GapDiagr3.Points.Add(New DataPoint() With {.X = BinaryResources.GetDouble(1022), .Y = BinaryResources.GetDouble(422)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(8), .Y = BinaryResources.GetDouble(8)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(9), .Y = BinaryResources.GetDouble(102)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(11), .Y = BinaryResources.GetDouble(239)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(43), .Y = BinaryResources.GetDouble(890)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(15), .Y = BinaryResources.GetDouble(100)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(60), .Y = BinaryResources.GetDouble(3130)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(92), .Y = BinaryResources.GetDouble(503)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(94), .Y = BinaryResources.GetDouble(60)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(93), .Y = BinaryResources.GetDouble(3158)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(690), .Y = BinaryResources.GetDouble(245)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(85), .Y = BinaryResources.GetDouble(1658)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(127), .Y = BinaryResources.GetDouble(1022)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(95), .Y = BinaryResources.GetDouble(377)})
+            GapDiagr3.Points.Add(New GraphDrawing2.DataPoint() With {.X = BinaryResources.GetDouble(1022), .Y = BinaryResources.GetDouble(422)})
             GapDiagrams.Add(GapDiagr3)
 
             If U.UnitSystem <> BinaryResources.GetInt(3) Then
-                Dim Ux As New UnitConversion
-                Ux = DetermineUnitConvertor(BinaryResources.GetInt(3), U.UnitSystem)
+                Dim Ux As New UnitConversions.UnitConversion
+                Ux = UnitConversions.DetermineUnitConvertor(BinaryResources.GetInt(3), U.UnitSystem)
                 ModifyUnits(Ux, True, U.UnitSystem, BinaryResources.GetInt(3))
             End If
         End Sub
@@ -293,12 +293,12 @@ Module GasketModule
         Public Position As Double
         Public Points As List(Of GraphDrawing2.DataPoint)
         Public Sub New()
-            Points = New List(Of DataPoint)
+            Points = New List(Of GraphDrawing2.DataPoint)
         End Sub
 
         Public Function Clone() As GasketDiagram
             Dim M As GasketDiagram = MemberwiseClone()
-            M.Points = New List(Of DataPoint)(Points)
+            M.Points = New List(Of GraphDrawing2.DataPoint)(Points)
             Return M
         End Function
 
@@ -330,7 +330,7 @@ Module GasketModule
             w.WriteStartElement(GENNAME)
             w.WriteAttributeString("ID", ID)
             w.WriteElementString("Gap", Position)
-            WriteDpointListToXML(w, Points, "PT", "Gap")
+            XmlStore.WriteDpointListToXML(w, Points, "PT", "Gap")
             w.WriteEndElement()
 
         End Sub
@@ -339,7 +339,7 @@ Module GasketModule
             For Each xn As Xml.XmlNode In w
                 Select Case xn.LocalName
                     Case Is = "Gap" : Position = xn.InnerText
-                    Case Is = "PT" : ReadDpointListFromXML(xn, Points)
+                    Case Is = "PT" : XmlStore.ReadDpointListFromXML(xn, Points)
                 End Select
             Next
 
@@ -389,9 +389,9 @@ Module GasketModule
 
         Public Sub ModifyUnits(ByRef convX As Double, ByRef ConvY As Double)
             Position *= convX
-            Dim MPT As New List(Of DataPoint)
+            Dim MPT As New List(Of GraphDrawing2.DataPoint)
             For Each MyP In Points
-                MPT.Add(New DataPoint With {.X = MyP.X * convX, .Y = MyP.Y * ConvY})
+                MPT.Add(New GraphDrawing2.DataPoint With {.X = MyP.X * convX, .Y = MyP.Y * ConvY})
             Next
             Points.Clear()
             Points.AddRange(MPT)

@@ -22,9 +22,9 @@ Partial Module UnitConversions
 
         'tiebacks
         Try
-            numstr = Project3D.bk.GetUpperBound(0)
+            numstr = CountryLookup.Project3D.bk.GetUpperBound(0)
             For i = 0 To numstr
-                ModifyUnits_Tieback(Project3D.bk(i), MyUnit, ModifyValues)
+                ModifyUnits_Tieback(CountryLookup.Project3D.bk(i), MyUnit, ModifyValues)
 
             Next
         Catch ex As Exception
@@ -33,9 +33,9 @@ Partial Module UnitConversions
 
         'soils
         Try
-            numstr = Project3D.by.Count - 1
+            numstr = CountryLookup.Project3D.by.Count - 1
             For i = 0 To numstr
-                ModifyUnits_Soil(Project3D.by(i), MyUnit, ModifyValues)
+                EarthPressure.ModifyUnits_Soil(CountryLookup.Project3D.by(i), MyUnit, ModifyValues)
 
             Next
         Catch ex As Exception
@@ -45,11 +45,11 @@ Partial Module UnitConversions
 
         'borings
         Try
-            numstr = Project3D.Borings.Count - 1
+            numstr = CountryLookup.Project3D.Borings.Count - 1
             For i = 0 To numstr
 
                 Try
-                    ModifyUnits_Layers(Project3D.Borings(i), MyUnit, ModifyValues)
+                    ModifyUnits_Layers(CountryLookup.Project3D.Borings(i), MyUnit, ModifyValues)
 
                 Catch ex As Exception
 
@@ -64,17 +64,17 @@ Partial Module UnitConversions
 
         'helicalPiles
         Try
-            numstr = HelicalAnchors.GetUpperBound(0)
+            numstr = CountryLookup.HelicalAnchors.GetUpperBound(0)
             For i = 0 To numstr
 
-                HelicalAnchors(i).ModifyUnits(MyUnit, ModifyValues)
+                CountryLookup.HelicalAnchors(i).ModifyUnits(MyUnit, ModifyValues)
             Next
         Catch ex As Exception
 
         End Try
 
         Try
-            For Each pil As PileFinModule.PileFinConfiguration In Project3D.PileFinConfigs
+            For Each pil As PileFinModule.PileFinConfiguration In CountryLookup.Project3D.PileFinConfigs
 
                 pil.ModifyUnits(MyUnit.D, ModifyValues, MyUnit.i)
             Next
@@ -84,10 +84,10 @@ Partial Module UnitConversions
 
 
         Try
-            numstr = NonHelicalSections.Count
+            numstr = CountryLookup.NonHelicalSections.Count
             For i = 1 To numstr
 
-                NonHelicalSections(i - 1).ModifyUnits(MyUnit, ModifyValues)
+                CountryLookup.NonHelicalSections(i - 1).ModifyUnits(MyUnit, ModifyValues)
             Next
 
         Catch ex As Exception
@@ -98,10 +98,10 @@ Partial Module UnitConversions
 
         'load test records
         Try
-            numstr = Project3D.ei.Count - 1
+            numstr = CountryLookup.Project3D.ei.Count - 1
             For i = 0 To numstr
 
-                Project3D.ei(i).ModifyUnits(MyUnit, ModifyValues)
+                CountryLookup.Project3D.ei(i).ModifyUnits(MyUnit, ModifyValues)
             Next
         Catch ex As Exception
 
@@ -114,7 +114,7 @@ Partial Module UnitConversions
             'modify stages and wall loads and reassign permissible 
 
             Dim stages = foundation(n).Stages()
-            ModifyUnits_Stage(stages, MyUnit, ModifyValues)
+            StageArrayUtils.ModifyUnits_Stage(stages, MyUnit, ModifyValues)
 
             Try
                 For Each ftg In foundation(n).Footings
@@ -136,7 +136,7 @@ Partial Module UnitConversions
                 For Each S As CylinderDrawings.PileRenderer In foundation(n).Anchors3
 
 
-                    S.Pile.GeneratePlatePositions(True, Project3D.co)
+                    S.Pile.GeneratePlatePositions(True, CountryLookup.Project3D.co)
 
                     foundation(n).UpdateAllPlatePositions(True)
                 Next
@@ -168,7 +168,7 @@ Partial Module UnitConversions
 
 
             Try
-                ModifyUnits_GroundWater(foundation(n).Water(), MyUnit, ModifyValues, foundation(n))
+                FlowBoundaryHelpers.ModifyUnits_GroundWater(foundation(n).Water(), MyUnit, ModifyValues, foundation(n))
             Catch ex As Exception
 
             End Try
@@ -247,7 +247,7 @@ Partial Module UnitConversions
             foundation(n).GroundProfile.ak = "Wall Properties " & foundation(n).Geometry.Panel & "(midspan)"
 
             stages = foundation(n).Stages()
-            Recheck_StagesDeepFND(stages, foundation(n).ProjectInfo, foundation(n), Project3D)
+            Recheck_StagesDeepFND(stages, foundation(n).ProjectInfo, foundation(n), CountryLookup.Project3D)
 
 
             SetDefaultGlobal(foundation(n).GroundProfile, foundation(0).Geometry)
@@ -269,15 +269,15 @@ Partial Module UnitConversions
 
 
         ''Update the other forms with the new units
-        ModifyUnits_Materials(Project3D.Concrete, MyUnit, ModifyValues)
-        ModifyUnits_Materials(Project3D.Steel, MyUnit, ModifyValues)
-        ModifyUnits_Materials(Project3D.RebarSteel, MyUnit, ModifyValues)
-        ModifyUnits_Materials(Project3D.bv, MyUnit, ModifyValues)
-        ModifyUnits_Materials(Project3D.bu, MyUnit, ModifyValues)
+        ModifyUnits_Materials(CountryLookup.Project3D.Concrete, MyUnit, ModifyValues)
+        ModifyUnits_Materials(CountryLookup.Project3D.Steel, MyUnit, ModifyValues)
+        ModifyUnits_Materials(CountryLookup.Project3D.RebarSteel, MyUnit, ModifyValues)
+        ModifyUnits_Materials(CountryLookup.Project3D.bv, MyUnit, ModifyValues)
+        ModifyUnits_Materials(CountryLookup.Project3D.bu, MyUnit, ModifyValues)
 
 
-        Project3D.GeneralInfo = foundation(0).ProjectInfo
-        ResetProjectInfo(GeneralInfo(), iu + 1)
+        CountryLookup.Project3D.GeneralInfo = foundation(0).ProjectInfo
+        ResetProjectInfo(CountryLookup.GeneralInfo(), iu + 1)
 
         Try
             SptAnalysis.Analysis.ModifyUnits(MyUnit)
@@ -287,10 +287,10 @@ Partial Module UnitConversions
         End Try
 
         Try
-            If Project3D.ca IsNot Nothing Then
-                numstr = Project3D.ca.Count - 1
+            If CountryLookup.Project3D.ca IsNot Nothing Then
+                numstr = CountryLookup.Project3D.ca.Count - 1
                 For i = 0 To numstr
-                    Project3D.ca(i).ConvertUnits(MyUnit, ModifyValues)
+                    CountryLookup.Project3D.ca(i).ConvertUnits(MyUnit, ModifyValues)
                 Next
             End If
         Catch ex As Exception
@@ -301,10 +301,10 @@ Partial Module UnitConversions
         Dim ubound As Integer
 
         Try
-            If LoadTestRecords() IsNot Nothing Then
-                ubound = LoadTestRecords.GetUpperBound(0)
+            If CountryLookup.LoadTestRecords() IsNot Nothing Then
+                ubound = CountryLookup.LoadTestRecords.GetUpperBound(0)
                 For j = 0 To ubound
-                    LoadTestRecords(j).ModifyUnits(MyUnit, ModifyValues)
+                    CountryLookup.LoadTestRecords(j).ModifyUnits(MyUnit, ModifyValues)
                 Next
             End If
         Catch ex As Exception
@@ -312,10 +312,10 @@ Partial Module UnitConversions
         End Try
 
         Try
-            If LoadTestRecordsLat() IsNot Nothing Then
-                ubound = LoadTestRecordsLat.GetUpperBound(0)
+            If CountryLookup.LoadTestRecordsLat() IsNot Nothing Then
+                ubound = CountryLookup.LoadTestRecordsLat.GetUpperBound(0)
                 For j = 0 To ubound
-                    LoadTestRecordsLat(j).ModifyUnits(MyUnit, ModifyValues)
+                    CountryLookup.LoadTestRecordsLat(j).ModifyUnits(MyUnit, ModifyValues)
                 Next
             End If
         Catch ex As Exception
@@ -391,12 +391,12 @@ Partial Module UnitConversions
         End If
 
 
-        For Each gte In Project3D.GeoTextiles
+        For Each gte In CountryLookup.Project3D.GeoTextiles
             gte.ModifyUnits_Geotextile(MyUnit, ModifyValues)
         Next
 
 
-        For Each SC In Project3D.StoneColumnSections
+        For Each SC In CountryLookup.Project3D.StoneColumnSections
             SC.ModifyUnits(MyUnit, ModifyValues)
         Next
     End Sub

@@ -56,7 +56,7 @@ Partial Module WalerAnalysis
                     Case "End_Is_VAR" : EndPT.IsVAR = nd.InnerText
                     Case "UserActive" : UserActive = nd.InnerText
                     Case "IsActive"
-                        ReadBooleanArrayFromXML(nd, IsActive)
+                        XmlStore.ReadBooleanArrayFromXML(nd, IsActive)
                     Case "nNodes"
                         nNodes = nd.InnerText
                     Case "StartTowaleWallIndexPoint"

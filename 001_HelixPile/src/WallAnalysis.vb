@@ -451,10 +451,10 @@ Module WallAnalysis
             ReDim PassiveSpringsA(RowCount + 0)
             ReDim PassiveSpringsB(RowCount + 0)
             For i = 0 To RowCount
-                Redim_SoilSpringStages(ActiveSpringsA(i), ColCount)
-                Redim_SoilSpringStages(ActiveSpringsB(i), ColCount)
-                Redim_SoilSpringStages(PassiveSpringsA(i), ColCount)
-                Redim_SoilSpringStages(PassiveSpringsB(i), ColCount)
+                SoilSpringSetup.Redim_SoilSpringStages(ActiveSpringsA(i), ColCount)
+                SoilSpringSetup.Redim_SoilSpringStages(ActiveSpringsB(i), ColCount)
+                SoilSpringSetup.Redim_SoilSpringStages(PassiveSpringsA(i), ColCount)
+                SoilSpringSetup.Redim_SoilSpringStages(PassiveSpringsB(i), ColCount)
             Next
 
             ReDim DisplacementDx(RowCount + 0, ColCount + 0)
@@ -885,10 +885,10 @@ Module WallAnalysis
                 Dim nh = RES.PositiveIndex.GetUpperBound(0)
                 For j = 0 To NodeCount()
 
-                    Redim_SoilSpringStages(W2.ActiveSpringsA(j), nh)
-                    Redim_SoilSpringStages(W2.ActiveSpringsB(j), nh)
-                    Redim_SoilSpringStages(W2.PassiveSpringsA(j), nh)
-                    Redim_SoilSpringStages(W2.PassiveSpringsB(j), nh)
+                    SoilSpringSetup.Redim_SoilSpringStages(W2.ActiveSpringsA(j), nh)
+                    SoilSpringSetup.Redim_SoilSpringStages(W2.ActiveSpringsB(j), nh)
+                    SoilSpringSetup.Redim_SoilSpringStages(W2.PassiveSpringsA(j), nh)
+                    SoilSpringSetup.Redim_SoilSpringStages(W2.PassiveSpringsB(j), nh)
 
                     For i = 0 To nh
                         W2.ActiveSpringsA(j).R(i) = ActiveSpringsA(j).R(i)

@@ -81,11 +81,11 @@ Partial Module WallDesign
         ' the redesign order falls to the moment comparison.
         If wall.Diaphragm(1).Type = 0 Then
             If loadTop.AxialForce <> 0 Then
-                checkTop.SlendernessRatio = Mu_RectConc(section, loadTop.AxialForce * fsTop, CBool(1), projectInfo.UnitSystem, strength)
-                checkTop.Pa = Pu_RectSlab(section, checkTop.SlendernessRatio, loadTop.AxialForce * fsTop, checkTop.SlendernessRatio, projectInfo.UnitSystem)
+                checkTop.SlendernessRatio = SlabDesign.Mu_RectConc(section, loadTop.AxialForce * fsTop, CBool(1), projectInfo.UnitSystem, strength)
+                checkTop.Pa = SlabDesign.Pu_RectSlab(section, checkTop.SlendernessRatio, loadTop.AxialForce * fsTop, checkTop.SlendernessRatio, projectInfo.UnitSystem)
             Else
                 ' Zero axial force takes the pure bending capacity, with Pa set to 1.
-                checkTop.SlendernessRatio = Mn_Conc_Rect(section, False, strength, projectInfo.UnitSystem)
+                checkTop.SlendernessRatio = SlabDesign.Mn_Conc_Rect(section, False, strength, projectInfo.UnitSystem)
                 checkTop.Pa = 1
             End If
             If checkTop.Pa = 1 And checkTop.SlendernessRatio = 1 Then
@@ -112,10 +112,10 @@ Partial Module WallDesign
 
         If wall.Diaphragm(1).Type = 0 Then
             If loadBottom.AxialForce <> 0 Then
-                checkBottom.SlendernessRatio = Mu_RectConc(section, loadBottom.AxialForce * fsBottom, CBool(1), projectInfo.UnitSystem, strength)
-                checkBottom.Pa = Pu_RectSlab(section, checkBottom.SlendernessRatio, loadBottom.AxialForce * fsBottom, checkBottom.SlendernessRatio, projectInfo.UnitSystem)
+                checkBottom.SlendernessRatio = SlabDesign.Mu_RectConc(section, loadBottom.AxialForce * fsBottom, CBool(1), projectInfo.UnitSystem, strength)
+                checkBottom.Pa = SlabDesign.Pu_RectSlab(section, checkBottom.SlendernessRatio, loadBottom.AxialForce * fsBottom, checkBottom.SlendernessRatio, projectInfo.UnitSystem)
             Else
-                checkBottom.SlendernessRatio = Mn_Conc_Rect(section, False, strength, projectInfo.UnitSystem)
+                checkBottom.SlendernessRatio = SlabDesign.Mn_Conc_Rect(section, False, strength, projectInfo.UnitSystem)
                 checkBottom.Pa = 1
             End If
             If checkBottom.Pa = 1 And checkBottom.SlendernessRatio = 1 Then
@@ -137,18 +137,18 @@ Partial Module WallDesign
         ' first's output, and result holds only the second call's outcome.
         If topUnchecked And bottomUnchecked Then
             If checkTop.StressCheck > checkBottom.StressCheck Then
-                result = CBool(Redesign_WallSlab_CIRcolTop(newSection, loadBottom.MomentX, loadBottom.AxialForce, fsTop, topLength, Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
-                result = CBool(Redesign_WallSlab_CIRcolTop(newSection, loadTop.MomentX, loadTop.AxialForce, fsBottom, bottomLength, Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
+                result = CBool(SlabDesign.Redesign_WallSlab_CIRcolTop(newSection, loadBottom.MomentX, loadBottom.AxialForce, fsTop, topLength, CountryLookup.Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
+                result = CBool(SlabDesign.Redesign_WallSlab_CIRcolTop(newSection, loadTop.MomentX, loadTop.AxialForce, fsBottom, bottomLength, CountryLookup.Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
             Else
-                result = CBool(Redesign_WallSlab_CIRcolTop(newSection, loadTop.MomentX, loadTop.AxialForce, fsBottom, bottomLength, Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
-                result = CBool(Redesign_WallSlab_CIRcolTop(newSection, loadBottom.MomentX, loadBottom.AxialForce, fsTop, topLength, Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
+                result = CBool(SlabDesign.Redesign_WallSlab_CIRcolTop(newSection, loadTop.MomentX, loadTop.AxialForce, fsBottom, bottomLength, CountryLookup.Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
+                result = CBool(SlabDesign.Redesign_WallSlab_CIRcolTop(newSection, loadBottom.MomentX, loadBottom.AxialForce, fsTop, topLength, CountryLookup.Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
             End If
         ElseIf loadTop.MomentX > loadBottom.MomentX Then
-            result = CBool(Redesign_WallSlab_CIRcolTop(newSection, loadBottom.MomentX, loadBottom.AxialForce, fsTop, topLength, Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
-            result = CBool(Redesign_WallSlab_CIRcolTop(newSection, loadTop.MomentX, loadTop.AxialForce, fsBottom, bottomLength, Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
+            result = CBool(SlabDesign.Redesign_WallSlab_CIRcolTop(newSection, loadBottom.MomentX, loadBottom.AxialForce, fsTop, topLength, CountryLookup.Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
+            result = CBool(SlabDesign.Redesign_WallSlab_CIRcolTop(newSection, loadTop.MomentX, loadTop.AxialForce, fsBottom, bottomLength, CountryLookup.Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
         Else
-            result = CBool(Redesign_WallSlab_CIRcolTop(newSection, loadTop.MomentX, loadTop.AxialForce, fsBottom, bottomLength, Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
-            result = CBool(Redesign_WallSlab_CIRcolTop(newSection, loadBottom.MomentX, loadBottom.AxialForce, fsTop, topLength, Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
+            result = CBool(SlabDesign.Redesign_WallSlab_CIRcolTop(newSection, loadTop.MomentX, loadTop.AxialForce, fsBottom, bottomLength, CountryLookup.Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
+            result = CBool(SlabDesign.Redesign_WallSlab_CIRcolTop(newSection, loadBottom.MomentX, loadBottom.AxialForce, fsTop, topLength, CountryLookup.Rebars(), settings.SLB_Smin, settings.SLB_Smax, settings.SLB_DS, settings.WL_SLW_Increase, settings.WL_SLW_Dmax, settings.WL_SP_Dminus, projectInfo, project.Concrete, project.RebarSteel))
         End If
 
         ' On failure the wall keeps its original section.

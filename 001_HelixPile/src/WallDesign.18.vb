@@ -459,7 +459,7 @@ Partial Module WallDesign
         End If
 
         If Version >= 215 Then
-            BaseWall.IsSlave = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            BaseWall.IsSlave = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         Else
             BaseWall.IsSlave = 1
         End If
@@ -474,15 +474,15 @@ Partial Module WallDesign
             Wall.PipeIsCustom = 0
             Wall.PileType = 0
         Else
-            Wall.WallTypeClassIndex = GetTextToCharNew(Data, index, delimiter)
-            Wall.PipeIsCustom = GetTextToCharNew(Data, index, delimiter)
-            Wall.PileType = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            Wall.WallTypeClassIndex = UnitConversions.GetTextToCharNew(Data, index, delimiter)
+            Wall.PipeIsCustom = UnitConversions.GetTextToCharNew(Data, index, delimiter)
+            Wall.PileType = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         End If
         If Version >= 262 Then
-            Wall.Swater = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            Wall.Swater = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         End If
         If Version >= 263 Then
-            Wall.PipesIncludeConcreteCap = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            Wall.PipesIncludeConcreteCap = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         Else
             Wall.PipesIncludeConcreteCap = True
         End If
@@ -505,23 +505,23 @@ Partial Module WallDesign
             Wall.Lag_Settings = New LaggingSettings
         End If
         If Version >= 266 Then
-            Wall.Secant_EmptyPile_Different = GetTextToCharNew(Data, index, delimiter)
-            Wall.Secant_EmptyPile_Size = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            Wall.Secant_EmptyPile_Different = UnitConversions.GetTextToCharNew(Data, index, delimiter)
+            Wall.Secant_EmptyPile_Size = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         Else
             Wall.Secant_EmptyPile_Different = False
             Wall.Secant_EmptyPile_Size = Wall.Width
         End If
 
         If Version >= 267 Then
-            Wall.UnreinforcedConcMatIndex = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            Wall.UnreinforcedConcMatIndex = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         Else
             Wall.UnreinforcedConcMatIndex = -1
         End If
 
         'multiple empty piles in secant
         If Version >= 268 Then
-            Wall.Secant_MultipleEmptyPiles = GetTextToCharNew(Data, index, delimiter)
-            Wall.Secant_NemptyPiles = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            Wall.Secant_MultipleEmptyPiles = UnitConversions.GetTextToCharNew(Data, index, delimiter)
+            Wall.Secant_NemptyPiles = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         Else
             Wall.Secant_MultipleEmptyPiles = False
             Wall.Secant_NemptyPiles = 0
@@ -529,9 +529,9 @@ Partial Module WallDesign
 
 
         If Version >= 269 Then
-            BaseWall.OptUseDifferentActiveDelta = GetTextToCharNew(Data, index, delimiter)
-            BaseWall.DFR_A = GetTextToCharNew(Data, index, delimiter)
-            BaseWall.DFR_AP = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            BaseWall.OptUseDifferentActiveDelta = UnitConversions.GetTextToCharNew(Data, index, delimiter)
+            BaseWall.DFR_A = UnitConversions.GetTextToCharNew(Data, index, delimiter)
+            BaseWall.DFR_AP = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
 
         Else
 
@@ -542,12 +542,12 @@ Partial Module WallDesign
 
         Wall.IsCombined = False
         If Version >= 270 Then
-            Wall.IsCombined = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            Wall.IsCombined = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
 
         End If
         If Version >= 271 Then
-            Wall.Lag_SteelFy = GetTextToCharNew(Data, index, delimiter)
-            Wall.Lag_SteelT = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            Wall.Lag_SteelFy = UnitConversions.GetTextToCharNew(Data, index, delimiter)
+            Wall.Lag_SteelT = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         Else
             Wall.Lag_SteelFy = Wall.FySteel
             Wall.Lag_SteelT = 20.0
@@ -560,28 +560,28 @@ Partial Module WallDesign
 
         Wall.TimberMatIndex = 1
         If Version >= 273 Then
-            Wall.TimberMatIndex = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            Wall.TimberMatIndex = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         End If
 
         Wall.ID = -1
         If Version >= 274 Then
-            Wall.ID = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            Wall.ID = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         End If
 
         If Version >= 275 Then
-            Wall.HasReinforcedSecondaryPile = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            Wall.HasReinforcedSecondaryPile = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
             index = StringToSlab(Data, index, Wall.SecondaryPile, delimiter, Version, DeepEx.GeneralInfo)
         End If
 
         If Version >= 276 Then
-            BaseWall.BaseDeltaPercent = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            BaseWall.BaseDeltaPercent = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         Else
             BaseWall.BaseDeltaPercent = 0.5
 
         End If
         If Version >= 277 Then
-            BaseWall.WallIsInclined = GetTextToCharNew(Data, index, delimiter)
-            BaseWall.BetaWall = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            BaseWall.WallIsInclined = UnitConversions.GetTextToCharNew(Data, index, delimiter)
+            BaseWall.BetaWall = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         Else
             BaseWall.WallIsInclined = False
             BaseWall.BetaWall = 0.0
@@ -589,7 +589,7 @@ Partial Module WallDesign
         End If
         Wall.Tag = ""
         If Version >= 278 Then
-            Wall.Tag = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            Wall.Tag = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         Else
             If RestoreTags Then
                 Wall.Tag = DeepEx.SetNextWallSectionTag()
@@ -601,8 +601,8 @@ Partial Module WallDesign
             Wall.GFRPmatIndex = 0
         Else
 
-            Wall.UseGFRP = GetTextToCharNew(Data, index, delimiter)
-            Wall.GFRPmatIndex = GetTextToCharNew(Data, index, WallBeta.DELIMITER)
+            Wall.UseGFRP = UnitConversions.GetTextToCharNew(Data, index, delimiter)
+            Wall.GFRPmatIndex = UnitConversions.GetTextToCharNew(Data, index, WallBeta.DELIMITER)
         End If
 
 

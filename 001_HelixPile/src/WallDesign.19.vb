@@ -26,10 +26,10 @@ Partial Module WallDesign
         myString = myWall.Name.ToString
         counter += myString.Length + BinaryResources.GetInt(3)
 
-        myWall.X = GetTextToCharNew(myText, counter, myDelimiter)
-        myWall.Top = GetTextToCharNew(myText, counter, myDelimiter)
-        myWallSec.Econc = GetTextToCharNew(myText, counter, myDelimiter)
-        myWallSec.Esteel = GetTextToCharNew(myText, counter, myDelimiter)
+        myWall.X = UnitConversions.GetTextToCharNew(myText, counter, myDelimiter)
+        myWall.Top = UnitConversions.GetTextToCharNew(myText, counter, myDelimiter)
+        myWallSec.Econc = UnitConversions.GetTextToCharNew(myText, counter, myDelimiter)
+        myWallSec.Esteel = UnitConversions.GetTextToCharNew(myText, counter, myDelimiter)
 
         myWallSec.Fc = GetTextToChar(myText, counter, stringend, myDelimiter, BinaryResources.GetInt(0))
         myString = myWallSec.Fc.ToString
@@ -456,7 +456,7 @@ Partial Module WallDesign
         End If
 
         If myVersion >= BinaryResources.GetDouble(215) Then
-            myWall.IsSlave = GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24)))
+            myWall.IsSlave = UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24)))
         Else
             myWall.IsSlave = BinaryResources.GetInt(1)
         End If
@@ -469,17 +469,17 @@ Partial Module WallDesign
             myWallSec.PipeIsCustom = BinaryResources.GetInt(1)
             myWallSec.PileType = BinaryResources.GetInt(1)
         Else
-            myWallSec.WallTypeClassIndex = CInt(GetTextToCharNew(myText, counter, myDelimiter))
-            myWallSec.PipeIsCustom = CBool(GetTextToCharNew(myText, counter, myDelimiter))
-            myWallSec.PileType = CInt(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+            myWallSec.WallTypeClassIndex = CInt(UnitConversions.GetTextToCharNew(myText, counter, myDelimiter))
+            myWallSec.PipeIsCustom = CBool(UnitConversions.GetTextToCharNew(myText, counter, myDelimiter))
+            myWallSec.PileType = CInt(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
         End If
 
         If myVersion >= BinaryResources.GetDouble(262) Then
-            myWallSec.Swater = CDbl(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+            myWallSec.Swater = CDbl(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
         End If
 
         If myVersion >= BinaryResources.GetDouble(263) Then
-            myWallSec.PipesIncludeConcreteCap = CBool(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+            myWallSec.PipesIncludeConcreteCap = CBool(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
         Else
             myWallSec.PipesIncludeConcreteCap = BinaryResources.GetInt(1)
         End If
@@ -505,8 +505,8 @@ Partial Module WallDesign
 
 
         If myVersion >= BinaryResources.GetDouble(266) Then
-            myWallSec.Secant_EmptyPile_Different = CBool(GetTextToCharNew(myText, counter, myDelimiter))
-            myWallSec.Secant_EmptyPile_Size = CDbl(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+            myWallSec.Secant_EmptyPile_Different = CBool(UnitConversions.GetTextToCharNew(myText, counter, myDelimiter))
+            myWallSec.Secant_EmptyPile_Size = CDbl(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
         Else
             myWallSec.Secant_EmptyPile_Different = BinaryResources.GetInt(1)
             myWallSec.Secant_EmptyPile_Size = myWallSec.Width
@@ -514,23 +514,23 @@ Partial Module WallDesign
 
 
         If myVersion >= BinaryResources.GetDouble(267) Then
-            myWallSec.UnreinforcedConcMatIndex = CInt(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+            myWallSec.UnreinforcedConcMatIndex = CInt(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
         Else
             myWallSec.UnreinforcedConcMatIndex = -1
         End If
 
         If myVersion >= BinaryResources.GetDouble(268) Then
-            myWallSec.Secant_MultipleEmptyPiles = CBool(GetTextToCharNew(myText, counter, myDelimiter))
-            myWallSec.Secant_NemptyPiles = CInt(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+            myWallSec.Secant_MultipleEmptyPiles = CBool(UnitConversions.GetTextToCharNew(myText, counter, myDelimiter))
+            myWallSec.Secant_NemptyPiles = CInt(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
         Else
             myWallSec.Secant_MultipleEmptyPiles = BinaryResources.GetInt(1)
             myWallSec.Secant_NemptyPiles = BinaryResources.GetInt(0)
         End If
 
         If myVersion >= BinaryResources.GetDouble(269) Then
-            myWall.OptUseDifferentActiveDelta = CBool(GetTextToCharNew(myText, counter, myDelimiter))
-            myWall.DFR_A = CDbl(GetTextToCharNew(myText, counter, myDelimiter))
-            myWall.DFR_AP = CDbl(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+            myWall.OptUseDifferentActiveDelta = CBool(UnitConversions.GetTextToCharNew(myText, counter, myDelimiter))
+            myWall.DFR_A = CDbl(UnitConversions.GetTextToCharNew(myText, counter, myDelimiter))
+            myWall.DFR_AP = CDbl(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
         Else
             myWall.OptUseDifferentActiveDelta = BinaryResources.GetInt(1)
             myWall.DFR_A = myWall.DFR
@@ -538,11 +538,11 @@ Partial Module WallDesign
         End If
 
         myWallSec.IsCombined = BinaryResources.GetInt(1)
-        If myVersion >= BinaryResources.GetDouble(270) Then myWallSec.IsCombined = CBool(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+        If myVersion >= BinaryResources.GetDouble(270) Then myWallSec.IsCombined = CBool(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
 
         If myVersion >= BinaryResources.GetDouble(271) Then
-            myWallSec.Lag_SteelFy = CDbl(GetTextToCharNew(myText, counter, myDelimiter))
-            myWallSec.Lag_SteelT = CDbl(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+            myWallSec.Lag_SteelFy = CDbl(UnitConversions.GetTextToCharNew(myText, counter, myDelimiter))
+            myWallSec.Lag_SteelT = CDbl(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
         Else
             myWallSec.Lag_SteelFy = myWallSec.FySteel
             myWallSec.Lag_SteelT = BinaryResources.GetDouble(9)
@@ -552,25 +552,25 @@ Partial Module WallDesign
         If myVersion >= BinaryResources.GetDouble(272) Then myWallSec.MyBoxSheet.FromString(myText, myDelimiter, counter, myVersion)
 
         myWallSec.TimberMatIndex = BinaryResources.GetInt(1)
-        If myVersion >= BinaryResources.GetDouble(273) Then myWallSec.TimberMatIndex = CInt(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+        If myVersion >= BinaryResources.GetDouble(273) Then myWallSec.TimberMatIndex = CInt(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
 
         myWallSec.ID = -1
-        If myVersion >= BinaryResources.GetDouble(274) Then myWallSec.ID = CInt(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+        If myVersion >= BinaryResources.GetDouble(274) Then myWallSec.ID = CInt(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
 
         If myVersion >= BinaryResources.GetDouble(275) Then
-            myWallSec.HasReinforcedSecondaryPile = CBool(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+            myWallSec.HasReinforcedSecondaryPile = CBool(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
             counter = SlabReportHelpers.StringToSlab(myText, counter, myWallSec.SecondaryPile, myDelimiter, myVersion, GeneralSettings.GeneralInfo)
         End If
 
         If myVersion >= BinaryResources.GetDouble(276) Then
-            myWall.BaseDeltaPercent = CDbl(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+            myWall.BaseDeltaPercent = CDbl(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
         Else
             myWall.BaseDeltaPercent = BinaryResources.GetDouble(291)
         End If
 
         If myVersion >= BinaryResources.GetDouble(277) Then
-            myWall.WallIsInclined = CBool(GetTextToCharNew(myText, counter, myDelimiter))
-            myWall.BetaWall = CDbl(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+            myWall.WallIsInclined = CBool(UnitConversions.GetTextToCharNew(myText, counter, myDelimiter))
+            myWall.BetaWall = CDbl(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
         Else
             myWall.WallIsInclined = BinaryResources.GetInt(1)
             myWall.BetaWall = BinaryResources.GetDouble(8)
@@ -579,7 +579,7 @@ Partial Module WallDesign
 
         myWallSec.Tag = TextDecoder.Decode("", 61475)
         If myVersion >= BinaryResources.GetDouble(278) Then
-            myWallSec.Tag = GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24)))
+            myWallSec.Tag = UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24)))
         ElseIf CreateDefaultNameIfNecessary Then
             myWallSec.Tag = GeneralSettings.SetNextWallSectionTag()
         End If
@@ -588,8 +588,8 @@ Partial Module WallDesign
             myWallSec.UseGFRP = BinaryResources.GetInt(1)
             myWallSec.GFRPmatIndex = BinaryResources.GetInt(1)
         Else
-            myWallSec.UseGFRP = CBool(GetTextToCharNew(myText, counter, myDelimiter))
-            myWallSec.GFRPmatIndex = CInt(GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
+            myWallSec.UseGFRP = CBool(UnitConversions.GetTextToCharNew(myText, counter, myDelimiter))
+            myWallSec.GFRPmatIndex = CInt(UnitConversions.GetTextToCharNew(myText, counter, ChrW(BinaryResources.GetInt(24))))
         End If
 
 

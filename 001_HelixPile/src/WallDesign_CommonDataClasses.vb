@@ -403,7 +403,7 @@ Partial Friend Module WallDesign
             End If
 
             If Version >= oIni.oPreProVer.ver215 Then
-                I1.IsSlave = CBool(GetTextToCharNew(s, n))
+                I1.IsSlave = CBool(UnitConversions.GetTextToCharNew(s, n))
             Else
                 I1.IsSlave = (True)
             End If
@@ -415,15 +415,15 @@ Partial Friend Module WallDesign
                 Wall.PipeIsCustom = (False)
                 Wall.PileType = 1
             Else
-                Wall.WallTypeClassIndex = CInt(GetTextToCharNew(s, n, sep))
-                Wall.PipeIsCustom = CBool(GetTextToCharNew(s, n, sep))
-                Wall.PileType = CInt(GetTextToCharNew(s, n))
+                Wall.WallTypeClassIndex = CInt(UnitConversions.GetTextToCharNew(s, n, sep))
+                Wall.PipeIsCustom = CBool(UnitConversions.GetTextToCharNew(s, n, sep))
+                Wall.PileType = CInt(UnitConversions.GetTextToCharNew(s, n))
             End If
             If Version >= oIni.oProVer.ver262 Then
-                Wall.Swater = CDbl(GetTextToCharNew(s, n))
+                Wall.Swater = CDbl(UnitConversions.GetTextToCharNew(s, n))
             End If
             If Version >= oIni.oProVer.ver263 Then
-                Wall.PipesIncludeConcreteCap = CBool(GetTextToCharNew(s, n))
+                Wall.PipesIncludeConcreteCap = CBool(UnitConversions.GetTextToCharNew(s, n))
             Else
                 Wall.PipesIncludeConcreteCap = False
             End If
@@ -441,30 +441,30 @@ Partial Friend Module WallDesign
                 Wall.Lag_Settings = New LaggingDesign.LaggingSettings
             End If
             If Version >= oIni.oProVer.ver266 Then
-                Wall.Secant_EmptyPile_Different = CBool(GetTextToCharNew(s, n, sep))
-                Wall.Secant_EmptyPile_Size = CDbl(GetTextToCharNew(s, n))
+                Wall.Secant_EmptyPile_Different = CBool(UnitConversions.GetTextToCharNew(s, n, sep))
+                Wall.Secant_EmptyPile_Size = CDbl(UnitConversions.GetTextToCharNew(s, n))
             Else
                 Wall.Secant_EmptyPile_Different = False
                 Wall.Secant_EmptyPile_Size = Wall.Width
             End If
             If Version >= oIni.oProVer.ver267 Then
-                Wall.UnreinforcedConcMatIndex = CInt(GetTextToCharNew(s, n))
+                Wall.UnreinforcedConcMatIndex = CInt(UnitConversions.GetTextToCharNew(s, n))
             Else
                 Wall.UnreinforcedConcMatIndex = -1
             End If
 
             If Version >= oIni.oProVer.ver268 Then
-                Wall.Secant_MultipleEmptyPiles = CBool(GetTextToCharNew(s, n, sep))
-                Wall.Secant_NemptyPiles = CInt(GetTextToCharNew(s, n))
+                Wall.Secant_MultipleEmptyPiles = CBool(UnitConversions.GetTextToCharNew(s, n, sep))
+                Wall.Secant_NemptyPiles = CInt(UnitConversions.GetTextToCharNew(s, n))
             Else
                 Wall.Secant_MultipleEmptyPiles = False
                 Wall.Secant_NemptyPiles = 0
             End If
 
             If Version >= oIni.oProVer.ver269 Then
-                I1.OptUseDifferentActiveDelta = CBool(GetTextToCharNew(s, n, sep))
-                I1.DFR_A = CDbl(GetTextToCharNew(s, n, sep)) ':(Dfra)
-                I1.DFR_AP = CDbl(GetTextToCharNew(s, n)) ':(DfraPass)
+                I1.OptUseDifferentActiveDelta = CBool(UnitConversions.GetTextToCharNew(s, n, sep))
+                I1.DFR_A = CDbl(UnitConversions.GetTextToCharNew(s, n, sep)) ':(Dfra)
+                I1.DFR_AP = CDbl(UnitConversions.GetTextToCharNew(s, n)) ':(DfraPass)
             Else
                 I1.OptUseDifferentActiveDelta = False
                 I1.DFR_A = I1.DFR
@@ -473,12 +473,12 @@ Partial Friend Module WallDesign
 
             Wall.IsCombined = (False)
             If Version >= oIni.oProVer.ver270 Then
-                Wall.IsCombined = CBool(GetTextToCharNew(s, n))
+                Wall.IsCombined = CBool(UnitConversions.GetTextToCharNew(s, n))
             End If
 
             If Version >= oIni.oProVer.ver271 Then
-                Wall.Lag_SteelFy = CDbl(GetTextToCharNew(s, n, sep))
-                Wall.Lag_SteelT = CDbl(GetTextToCharNew(s, n))
+                Wall.Lag_SteelFy = CDbl(UnitConversions.GetTextToCharNew(s, n, sep))
+                Wall.Lag_SteelT = CDbl(UnitConversions.GetTextToCharNew(s, n))
             Else
                 Wall.Lag_SteelFy = Wall.FySteel
                 Wall.Lag_SteelT = 0.9
@@ -489,26 +489,26 @@ Partial Friend Module WallDesign
             End If
 
             Wall.TimberMatIndex = 1
-            If Version >= oIni.oProVer.ver273 Then Wall.TimberMatIndex = CInt(GetTextToCharNew(s, n))
+            If Version >= oIni.oProVer.ver273 Then Wall.TimberMatIndex = CInt(UnitConversions.GetTextToCharNew(s, n))
 
             Wall.ID = -1
             If Version >= oIni.oProVer.ver274 Then
-                Wall.ID = CInt(GetTextToCharNew(s, n))
+                Wall.ID = CInt(UnitConversions.GetTextToCharNew(s, n))
             End If
 
             If Version >= oIni.oProVer.ver275 Then
-                Wall.HasReinforcedSecondaryPile = CBool(GetTextToCharNew(s, n))
+                Wall.HasReinforcedSecondaryPile = CBool(UnitConversions.GetTextToCharNew(s, n))
                 n = SlabReportHelpers.StringToSlab(s, n, Wall.SecondaryPile, sep, Version, pFoundationMain.GeneralInfo)
             End If
             If Version >= oIni.oProVer.ver276 Then
-                I1.BaseDeltaPercent = CDbl(GetTextToCharNew(s, n))
+                I1.BaseDeltaPercent = CDbl(UnitConversions.GetTextToCharNew(s, n))
             Else
                 I1.BaseDeltaPercent = 100
             End If
 
             If Version >= oIni.oProVer.ver277 Then
-                I1.WallIsInclined = CBool(GetTextToCharNew(s, n, sep))
-                I1.BetaWall = CDbl(GetTextToCharNew(s, n))
+                I1.WallIsInclined = CBool(UnitConversions.GetTextToCharNew(s, n, sep))
+                I1.BetaWall = CDbl(UnitConversions.GetTextToCharNew(s, n))
             Else
                 I1.WallIsInclined = False
                 I1.BetaWall = 0
@@ -516,7 +516,7 @@ Partial Friend Module WallDesign
 
             Wall.Tag = ""
             If Version >= oIni.oProVer.ver278 Then
-                Wall.Tag = CStr(GetTextToCharNew(s, n))
+                Wall.Tag = CStr(UnitConversions.GetTextToCharNew(s, n))
             Else
                 If ReNew Then
                     Wall.Tag = pFoundationMain.SetNextWallSectionTag()
@@ -527,8 +527,8 @@ Partial Friend Module WallDesign
                 Wall.UseGFRP = False
                 Wall.GFRPmatIndex = 1
             Else
-                Wall.UseGFRP = CBool(GetTextToCharNew(s, n, sep))
-                Wall.GFRPmatIndex = CInt(GetTextToCharNew(s, n))
+                Wall.UseGFRP = CBool(UnitConversions.GetTextToCharNew(s, n, sep))
+                Wall.GFRPmatIndex = CInt(UnitConversions.GetTextToCharNew(s, n))
             End If
 
             Return n

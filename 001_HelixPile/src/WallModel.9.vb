@@ -89,30 +89,30 @@ Partial Friend Module WallModel
 
             Get_Perimeter_FEM = New List(Of HelixPile.FEnode3D)
 
-            Dim VertexTOP As Node = GetStartVertexDX(Project3D.Nodes, Project3D.Connectors, True, Project3D)
-            Dim VertexBOT As Node = GetEndVertexDX(Project3D.Nodes, Project3D.Connectors, True)
+            Dim VertexTOP As NodeTools.Node = GetStartVertexDX(CountryLookup.Project3D.Nodes, CountryLookup.Project3D.Connectors, True, CountryLookup.Project3D)
+            Dim VertexBOT As NodeTools.Node = GetEndVertexDX(CountryLookup.Project3D.Nodes, CountryLookup.Project3D.Connectors, True)
 
             Dim PileTailInternalDist As Double
             Dim PileHeadInternalDist As Double
 
 
-            If IsSingleType Or Project3D.ModelProperties.ModelWallSegmentsAsSingleItems Then
+            If IsSingleType Or CountryLookup.Project3D.ModelProperties.ModelWallSegmentsAsSingleItems Then
 
                 Get_Perimeter_FEM.Add(New HelixPile.FEnode3D(0, VertexTOP.X, VertexTOP.Y, VertexTOP.Z, 0))
                 Get_Perimeter_FEM.Add(New HelixPile.FEnode3D(0, VertexBOT.X, VertexBOT.Y, VertexBOT.Z, 0))
 
-                With Project3D.WallPerimeters(WallIndex)
-                    PileTailInternalDist = .ReturnBaseWallLength(Project3D.DesignSections)
+                With CountryLookup.Project3D.WallPerimeters(WallIndex)
+                    PileTailInternalDist = .ReturnBaseWallLength(MOD_3D_Project.Project3D.DesignSections)
                 End With
 
-                With Project3D.WallPerimeters(WallIndex)
-                    PileHeadInternalDist = .ReturnBaseWallLengthEND(Project3D.DesignSections)
+                With CountryLookup.Project3D.WallPerimeters(WallIndex)
+                    PileHeadInternalDist = .ReturnBaseWallLengthEND(MOD_3D_Project.Project3D.DesignSections)
                 End With
                 If Not IsSingleType Then
                     'Falls die FULLY MODELED WALL Segemt_AS_SINGLE option nicht gewählt worden ist.
 
-                    Dim CorrectionLenght As List(Of Node) = New List(Of Node)
-                    CorrectionLenght = GetWallItemPositionBottom(Project3D, True, False)
+                    Dim CorrectionLenght As List(Of NodeTools.Node) = New List(Of NodeTools.Node)
+                    CorrectionLenght = GetWallItemPositionBottom(CountryLookup.Project3D, True, False)
                     If CorrectionLenght.Count > 1 Then
                         PileTailInternalDist = Math.Round(VertexTOP.Z - CorrectionLenght(0).Z, 2)
                         PileHeadInternalDist = Math.Round(VertexBOT.Z - CorrectionLenght(CorrectionLenght.Count - 1).Z, 2)
@@ -124,11 +124,11 @@ Partial Friend Module WallModel
 
             Else
 
-                Dim PerimeterTop As New List(Of Node)
-                PerimeterTop = GetWallItemPositionTop(Project3D, True, False)
+                Dim PerimeterTop As New List(Of NodeTools.Node)
+                PerimeterTop = GetWallItemPositionTop(CountryLookup.Project3D, True, False)
 
-                Dim PerimeterBot As New List(Of Node)
-                PerimeterBot = GetWallItemPositionBottom(Project3D, True, False)
+                Dim PerimeterBot As New List(Of NodeTools.Node)
+                PerimeterBot = GetWallItemPositionBottom(CountryLookup.Project3D, True, False)
 
 
                 For Each InsertBt In PerimeterTop
@@ -147,8 +147,8 @@ Partial Friend Module WallModel
         Public Function Get_v1_v2_FEM() As Double()
             'using Spdevec nur mit genau dx, dy
 
-            Dim VertexTOP As Node = GetStartVertexDX(Project3D.Nodes, Project3D.Connectors, True, Project3D)
-            Dim VertexBOT As Node = GetEndVertexDX(Project3D.Nodes, Project3D.Connectors, True)
+            Dim VertexTOP As NodeTools.Node = GetStartVertexDX(CountryLookup.Project3D.Nodes, CountryLookup.Project3D.Connectors, True, CountryLookup.Project3D)
+            Dim VertexBOT As NodeTools.Node = GetEndVertexDX(CountryLookup.Project3D.Nodes, CountryLookup.Project3D.Connectors, True)
 
             Dim V1V2Dist As Double = Math.Sqrt(((VertexBOT.X - VertexTOP.X) ^ 2) + ((VertexBOT.Y - VertexTOP.Y) ^ 2) + ((VertexBOT.Z - VertexTOP.Z) ^ 2))
 

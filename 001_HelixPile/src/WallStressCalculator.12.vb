@@ -174,8 +174,8 @@ Partial Module WallStressCalculator
                             ya = r.LineSegments(ETlayer).yp(WALLLayer)
                             yb = r.LineSegments(ETlayer).yp(WALLLayer + 1)
 
-                            tyb = ya + real_moment_centerY * (Y_Surface(LDIR, xa, WMaterial, f, ET, True) - ya)
-                            tZya = yb + real_moment_centerY * (Y_Surface(LDIR, xb, WMaterial, f, ET, True) - yb)
+                            tyb = ya + real_moment_centerY * (SurfaceCalculations.Y_Surface(LDIR, xa, WMaterial, f, ET, True) - ya)
+                            tZya = yb + real_moment_centerY * (SurfaceCalculations.Y_Surface(LDIR, xb, WMaterial, f, ET, True) - yb)
 
                             SURounded = (W1 * tyb + W2 * tZya) / (W1 + W2)
 

@@ -149,7 +149,7 @@ Partial Module WallStressCalculator
             Dim Units_RT As UnitConversions.UnitConversion
             ' MaterialTable(iSoil - 1) is read here, so iSoil must be at least 1 in this branch.
             If iSoil >= BinaryResources.GetInt(3) Then
-                Units_RT = DetermineUnitConvertor(MaterialTable(iSoil - 1), MaterialTable(0))
+                Units_RT = UnitConversions.DetermineUnitConvertor(MaterialTable(iSoil - 1), MaterialTable(0))
                 RebarSteelcolection.ModifyUnits(Units_RT, False)
                 ' The area factor is the reciprocal of PoissonRatio and the force factor is
                 ' PoissonRatio itself. A value of 2 gives 0.5 and 2.
@@ -159,7 +159,7 @@ Partial Module WallStressCalculator
 
             HeightForMis = A_RT_InAreaPPlease * Fv_Allow
 
-            Crition = HeightForMis * Vconc_Cap_Rect(RebarSteelcolection, 0.0#, 0.0#, 0.0#, L_R_PorS_Ratio * System.Math.Abs(PN_LateralForce), 0.0#, IsCantilever, False)
+            Crition = HeightForMis * SlabDesign.Vconc_Cap_Rect(RebarSteelcolection, 0.0#, 0.0#, 0.0#, L_R_PorS_Ratio * System.Math.Abs(PN_LateralForce), 0.0#, IsCantilever, False)
             If RTWlls.GeneralType = 1 Then
                 ' Capacity is scaled by WidthH / SpaceH, the same factor applied to the water
                 ' forces above.
@@ -197,7 +197,7 @@ Partial Module WallStressCalculator
                     ' Only points with positive sve and a soil friction angle above zero are
                     ' recomputed.
                     If RTWlls.LineSegments(j).sve(i, WinIndex) > 0 Then
-                        If SoilAt_XYZ(WinIndex, RTWlls.LineSegments(j).xp(i), RTWlls.LineSegments(j).yp(i), SlabData_at_Joint, GI, SysSetts, RVals, SSI, False, GWI, CantBool, False, False, MP.Slabs, MP, 0.0#).FrictionAngle > 0 Then
+                        If UnitConversions.SoilAt_XYZ(WinIndex, RTWlls.LineSegments(j).xp(i), RTWlls.LineSegments(j).yp(i), SlabData_at_Joint, GI, SysSetts, RVals, SSI, False, GWI, CantBool, False, False, MP.Slabs, MP, 0.0#).FrictionAngle > 0 Then
 
                             PA = BWspr.ActiveSpringsA(i).e(WinIndex)
                             PT = RTWlls.LineSegments(j).sxi(i, WinIndex)

@@ -12,8 +12,8 @@ Partial Friend Module WallStressCalculator
         For islayer = 1 To nlayers
             EL_junction(islayer) = LEM.Layers(islayer).EL
         Next
-        Dim backFillHeight As Double = Y_SurfaceGeneral(islice, YYC, project, Fcr)
-        Dim PHEL_water As Double = Water_EL(islice, YYC, project, iwater, project.Walls(0).WallSpacing(islice))
+        Dim backFillHeight As Double = SurfaceCalculations.Y_SurfaceGeneral(islice, YYC, project, Fcr)
+        Dim PHEL_water As Double = FlowBoundaryHelpers.Water_EL(islice, YYC, project, iwater, project.Walls(0).WallSpacing(islice))
 
         If nlayers = 1 Then
             If PHEL_water < EL_junction(1) Then
@@ -284,7 +284,7 @@ Partial Friend Module WallStressCalculator
         End Select
 
         nlayers0Pw = boring.Nlayers()
-        nPorewater_EL = Y_Surface(usegd, XYC, stage, wall, slice, allRTLines)
+        nPorewater_EL = SurfaceCalculations.Y_Surface(usegd, XYC, stage, wall, slice, allRTLines)
 
         If XYBottom >= nPorewater_EL Then
             dummy_value = d0

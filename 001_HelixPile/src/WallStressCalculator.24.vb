@@ -168,13 +168,13 @@ Partial Module WallStressCalculator
                         'draw water level if it exists
                         If Not project Is Nothing Then
                             If project.Walls(0).S(stageIndex).c.f Then
-                                wY = Y_water(stageIndex, project.Walls(0).S(stageIndex).c, 0.5 * (crossings(bu) + crossings(bu + 1)), project.Walls(levelIndex).MyWall.X)
+                                wY = FlowBoundaryHelpers.Y_water(stageIndex, project.Walls(0).S(stageIndex).c, 0.5 * (crossings(bu) + crossings(bu + 1)), project.Walls(levelIndex).MyWall.X)
                             End If
                             If wY <= eFill = True And wY > Bot1 Then
                                 Dim waterY = CInt(Y0 + (grid.Ymax - wY) * grid.YScale)
                                 gr.DrawLine(Pens.Blue, Half1, waterY, Half2, waterY)
                                 Dim TextX As Integer = CInt(0.5 * (Half1 + Half2))
-                                DrawWaterMark(gr, TextX, waterY, True, UnitConversions.CutoffDepth)
+                                FlowBoundaryHelpers.DrawWaterMark(gr, TextX, waterY, True, UnitConversions.CutoffDepth)
                             End If
 
                         End If

@@ -76,9 +76,9 @@ generateExcel:
         Dim waterStage As Integer
 
         Dim ELw As Double
-        ELw = Water_EL(i, ssX.X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
+        ELw = FlowBoundaryHelpers.Water_EL(i, ssX.X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
         Dim ELwBack As Double
-        ELwBack = Water_EL(i, ourEQ.RightSurface(BinaryResources.GetInt(1)).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
+        ELwBack = FlowBoundaryHelpers.Water_EL(i, ourEQ.RightSurface(BinaryResources.GetInt(1)).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
         Dim EQ_X2 As Double = ourEQ.LeftSurface(ourEQ.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y
         Dim EQ_YBack As Double = ourEQ.RightSurface(BinaryResources.GetInt(1)).Y
         For j As Integer = BinaryResources.GetInt(1) To u
@@ -120,8 +120,8 @@ generateExcel:
         Dim elb As Double = D.NodeY(BinaryResources.GetInt(1))
         Dim waterStage As Integer
 
-        Dim ELw As Double = Water_EL(i, ourEQ.LeftSurface(ourEQ.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
-        Dim ELwBack As Double = Water_EL(i, ourEQ.RightSurface(BinaryResources.GetInt(1)).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
+        Dim ELw As Double = FlowBoundaryHelpers.Water_EL(i, ourEQ.LeftSurface(ourEQ.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
+        Dim ELwBack As Double = FlowBoundaryHelpers.Water_EL(i, ourEQ.RightSurface(BinaryResources.GetInt(1)).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
 
         If ELw = ELwBack Then
             CALC_RT_WALL_TidalUpliftAndMoment = BinaryResources.GetDouble(8)
@@ -156,8 +156,8 @@ fineeee:
 
         Dim elb As Double = D.NodeY(BinaryResources.GetInt(1))
         Dim waterStage As Integer
-        Dim ELw As Double = Water_EL(i, ourEQ.LeftSurface(ourEQ.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
-        Dim ELwBack As Double = Water_EL(i, ourEQ.RightSurface(BinaryResources.GetInt(1)).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
+        Dim ELw As Double = FlowBoundaryHelpers.Water_EL(i, ourEQ.LeftSurface(ourEQ.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
+        Dim ELwBack As Double = FlowBoundaryHelpers.Water_EL(i, ourEQ.RightSurface(BinaryResources.GetInt(1)).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
         If ELw = ELwBack Then Exit Sub
 
 

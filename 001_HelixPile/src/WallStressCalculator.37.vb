@@ -14,7 +14,7 @@ Partial Module WallStressCalculator
                 settings.Encoding = New Text.UTF8Encoding()
                 Dim writer As XmlWriter = XmlWriter.Create(xmlString, settings)
                 writer.WriteStartElement("")
-                writer.WriteAttributeString("", MyVersion)
+                writer.WriteAttributeString("", UnitConversions.MyVersion)
                 For i As Integer = 0 To FootingPiles.Count - 1
                     FootingPiles.Item(i).WriteToXML(writer)
                 Next
@@ -65,7 +65,7 @@ Partial Module WallStressCalculator
                 settings.Encoding = New Text.UTF8Encoding()
                 Dim writer As XmlWriter = XmlWriter.Create(xmlString, settings)
                 writer.WriteStartElement("")
-                writer.WriteAttributeString("", MyVersion)
+                writer.WriteAttributeString("", UnitConversions.MyVersion)
                 For i As Integer = 0 To InfillZones.Count - 1
                     InfillZones(i).WriteToXML(writer, i)
                 Next

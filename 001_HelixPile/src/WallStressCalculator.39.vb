@@ -12,75 +12,75 @@ Partial Module WallStressCalculator
                     Case "DisplayMidSurface"
                         ds.np = CInt(choice.InnerText)
                     Case "xp"
-                        Call ReadDoubleArrayFromXML(choice, ds.xp)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.xp)
                     Case "yp"
-                        Call ReadDoubleArrayFromXML(choice, ds.yp)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.yp)
                     Case "an"
-                        Call ReadDoubleArrayFromXML(choice, ds.an)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.an)
                     Case "xDir"
-                        Call ReadIntegerArrayFromXML(choice, ds.xDir)
+                        Call XmlStore.ReadIntegerArrayFromXML(choice, ds.xDir)
                     Case "yDir"
-                        Call ReadIntegerArrayFromXML(choice, ds.yDir)
+                        Call XmlStore.ReadIntegerArrayFromXML(choice, ds.yDir)
                     Case "IsAtBot"
-                        Call ReadBooleanArrayFromXML(choice, ds.IsAtBot)
+                        Call XmlStore.ReadBooleanArrayFromXML(choice, ds.IsAtBot)
                     Case "IsKey"
-                        Call ReadBooleanArrayFromXML(choice, ds.IsKey)
+                        Call XmlStore.ReadBooleanArrayFromXML(choice, ds.IsKey)
                     Case "EurI"
-                        Call ReadDoubleArrayFromXML(choice, ds.EurI)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.EurI)
                     Case "EurJ"
-                        Call ReadDoubleArrayFromXML(choice, ds.EurJ)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.EurJ)
                     Case "ecc"
-                        Call ReadDoubleArrayFromXML(choice, ds.ecc)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.ecc)
                     Case "ci"
-                        Call ReadDoubleArrayFromXML(choice, ds.ci)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.ci)
                     Case "cj"
-                        Call ReadDoubleArrayFromXML(choice, ds.cj)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.cj)
                     Case "fri"
-                        Call ReadDoubleArrayFromXML(choice, ds.fri)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.fri)
                     Case "frj"
-                        Call ReadDoubleArrayFromXML(choice, ds.frj)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.frj)
                     Case "sy"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.sy)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.sy)
                     Case "sxi"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.sxi)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.sxi)
                     Case "sxj"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.sxj)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.sxj)
                     Case "st"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.st)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.st)
                     Case "sve"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.sve)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.sve)
                     Case "svt"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.svt)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.svt)
                     Case "sveb"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.sveb)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.sveb)
                     Case "up"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.up)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.up)
                     Case "uWave"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.uWave)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.uWave)
                     Case "uFlow"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.uFlow)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.uFlow)
                     Case "EQx"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.EQx)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.EQx)
                     Case "EQy"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.EQy)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.EQy)
                     Case "QLx"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.QLx)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.QLx)
                     Case "QLy"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.QLy)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.QLy)
                     Case "qx"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.qx)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.qx)
                     Case "qy"
-                        Call ReadDouble2ArrayXML(choice.ChildNodes, ds.qy)
+                        Call XmlStore.ReadDouble2ArrayXML(choice.ChildNodes, ds.qy)
                     Case "SoilType"
-                        Call ReadIntegerArrayFromXML(choice, ds.SoilType)
+                        Call XmlStore.ReadIntegerArrayFromXML(choice, ds.SoilType)
                     Case "gd"
-                        Call ReadDoubleArrayFromXML(choice, ds.gd)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.gd)
                     Case "gt"
-                        Call ReadDoubleArrayFromXML(choice, ds.gt)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.gt)
                     Case "Kx"
-                        Call ReadDoubleArrayFromXML(choice, ds.Kx)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.Kx)
                     Case "v"
-                        Call ReadDoubleArrayFromXML(choice, ds.v)
+                        Call XmlStore.ReadDoubleArrayFromXML(choice, ds.v)
 
                 End Select
 

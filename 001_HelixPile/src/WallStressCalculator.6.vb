@@ -596,7 +596,7 @@ NextU:
                 ' removal. The end points are never removed, while interior points at or right of
                 ' the last point are.
                 If Dsxa(K).LeftSurface(J).X >= Dsxa(K).LeftSurface(NPu).X Then
-                    Erase_SurfacePoint(Dsxa(K), J, True)
+                    SummaryTableBuilder.Erase_SurfacePoint(Dsxa(K), J, True)
                     GoTo NextU
                 End If
             Next J
@@ -613,7 +613,7 @@ NextB:
                 ' Interior points at or left of the first point are removed, again restarting
                 ' after each erase.
                 If Dsxa(K).RightSurface(J).X <= Dsxa(K).RightSurface(0).X Then
-                    Erase_SurfacePoint(Dsxa(K), J, False)
+                    SummaryTableBuilder.Erase_SurfacePoint(Dsxa(K), J, False)
                     GoTo NextB
                 End If
             Next J

@@ -224,7 +224,7 @@ Public Class WaterData
 			section.Walls(iWall).Water.GroundwaterLevel = CDbl(frm.GatewayTextBox.Text)
 		Next
 		For i = firstStage To lastStage
-			Dim opts As AnalysisOptions = section.Stages(i).WaterOptions
+			Dim opts As FlowBoundaryHelpers.AnalysisOptions = section.Stages(i).WaterOptions
 			If frm.NoneModeRadio.Checked Then
 				opts.Mode = 1
 			End If

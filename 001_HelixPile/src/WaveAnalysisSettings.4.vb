@@ -33,7 +33,7 @@ Partial Module MOD_WavePressures
             ' same node and ti reaches the same X on either side.
             Surface.Add(New MOD_RC_Slab.Node3D With {.X = HP.X, .Y = HP.Y, .Z = HP.Z})
 
-            Dim Y_BOT As Double = Y_Surface(MyN, Surface(0).X, DS.Stages(MyN))
+            Dim Y_BOT As Double = ModMain.Y_Surface(MyN, Surface(0).X, DS.Stages(MyN))
             ELBOT = Y_BOT 'Sea floor elevation at seaward distance
             ' d goes negative when the ground at the pile is above ELW. The ASCE and Allsop
             ' formulas below take it as is.
@@ -115,13 +115,13 @@ Partial Module MOD_WavePressures
                     End If
                     MyXML.Add_SimpleEqual("x", "far", System.Math.Round(xfar, 3), DS.ProjectInfo.UnitL & " at far distance (2.5 times wave length)")
                     MyXML.Add_SimpleEqual("x", "front", System.Math.Round(xFront, 3), DS.ProjectInfo.UnitL & " at front berm if present (5 times wave length)")
-                    Dim Yfar As Double = Y_Surface(MyN, xfar, DS)
+                    Dim Yfar As Double = ModMain.Y_Surface(MyN, xfar, DS)
                     MyXML.Add_SimpleEqual("EL", "ground.far", System.Math.Round(Yfar, 3), DS.ProjectInfo.UnitL & " at xfar")
                     Dim di As Double = d
                     ' di replaces the pile-position depth with the depth at xfar. alpha2, the
                     ' rubble mound lamda and the modified Goda terms use di.
                     di = ELW - Yfar 'depth at wave slope versus ELw - y-position (normal elevation)
-                    Dim Y_BOT_front As Double = Y_Surface(MyN, xFront, DS)  'EL of sea bottom at front position
+                    Dim Y_BOT_front As Double = ModMain.Y_Surface(MyN, xFront, DS)  'EL of sea bottom at front position
                     Dim ELbot_front As Double = ELW - Y_BOT_front 'Height of SWL above wall bottom
                     MyXML.Add_TwoParameterSubtract("h", "b", "EL", "w", "EL", "ground.far", System.Math.Round(di, 3), DS.ProjectInfo.UnitL & " at xfar")
                     'Adjust Goda lamda values for Rubble mount

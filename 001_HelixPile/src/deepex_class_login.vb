@@ -32,7 +32,7 @@ Public Class WallModel
             i.Copy(n, True, True, True, True)
             result.Stages.Add(n)
         Next
-        CopyWater(GroundWater, result.GroundWater, True, False)
+        FlowBoundaryHelpers.CopyWater(GroundWater, result.GroundWater, True, False)
         Return result
     End Function
 

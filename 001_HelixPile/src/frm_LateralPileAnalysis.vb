@@ -5,20 +5,20 @@ Public Class FRM_LateralPileAnalysis
 
         ' This call is required by the designer.
         InitializeComponent()
-        UpdatePYpileData(DesignSections(nDES).Stages(iST).d.cc)
+        UpdatePYpileData(CountryLookup.DesignSections(nDES).Stages(iST).d.cc)
         DxValueColumn.HeaderText = DxValueColumn.HeaderText & "" & ModelInfo.GeneralInfo.d & ""
         PyDColumn.HeaderText = PyDColumn.HeaderText & "" & ModelInfo.GeneralInfo.pan & ""
         DxReportLabel2.Text = ModelInfo.GeneralInfo.d
         Me.ShowDialog()
         If GetValues Then
             If ApplyToAllSectionsCheck2.Checked Then
-                For IG = 0 To DesignSections.GetUpperBound(0)
-                    GetDS_PY(DesignSections(IG), iST)
+                For IG = 0 To CountryLookup.DesignSections.GetUpperBound(0)
+                    GetDS_PY(CountryLookup.DesignSections(IG), iST)
                 Next
-                ResetCalculatedDesignSection(DesignSections)
+                ResetCalculatedDesignSection(MOD_3D_Project.DesignSections)
             Else
-                GetDS_PY(DesignSections(nDES), iST)
-                ResetCalculatedDesignSection(DesignSections(nDES), False)
+                GetDS_PY(CountryLookup.DesignSections(nDES), iST)
+                ResetCalculatedDesignSection(MOD_3D_Project.DesignSections(nDES), False)
             End If
         End If
     End Sub
@@ -59,7 +59,7 @@ Public Class FRM_LateralPileAnalysis
                 d(0, i + 1) = i
                 d(1, i + 1) = p.DX(i)
             Next
-            GenerateGridFromString(gv, d, False)
+            SummaryTableBuilder.GenerateGridFromString(gv, d, False)
         End If
     End Sub
     Private Sub GetDXgrid(ByRef p As DepthMultiplierTable, ByRef gv As DataGridView)
@@ -88,7 +88,7 @@ Public Class FRM_LateralPileAnalysis
                 d(2, i + 1) = p.PYmult(i).PushForce
                 d(3, i + 1) = p.PYmult(i).PushDisplacement
             Next
-            GenerateGridFromString(gv, d, False)
+            SummaryTableBuilder.GenerateGridFromString(gv, d, False)
         End If
     End Sub
     Private Sub GetPYgrid(ByRef p As DepthMultiplierTable, ByRef gv As DataGridView)

@@ -8,31 +8,31 @@ Partial Public Class FRM_Main
         Try
             'test if the current design section is linked
             zIparent = SelectedLoadCase
-            zIparent = GetMyDSparent(Project3D.DesignSections, zIparent)
-            Dim MyParent As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
-            Project3D.DesignSections(zIparent).Stages(0).GeneralInfo.MaxDepth = MaxDepthInput.Value
-            For i As Integer = 0 To Project3D.DesignSections(zIparent).Stages.Count - 1
-                Project3D.DesignSections(zIparent).Stages(i).GeneralInfo.MaxDepth = Project3D.DesignSections(zIparent).Stages(0).GeneralInfo.MaxDepth
+            zIparent = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, zIparent)
+            Dim MyParent As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            CountryLookup.Project3D.DesignSections(zIparent).Stages(0).GeneralInfo.MaxDepth = MaxDepthInput.Value
+            For i As Integer = 0 To CountryLookup.Project3D.DesignSections(zIparent).Stages.Count - 1
+                CountryLookup.Project3D.DesignSections(zIparent).Stages(i).GeneralInfo.MaxDepth = CountryLookup.Project3D.DesignSections(zIparent).Stages(0).GeneralInfo.MaxDepth
             Next
 
             Dim zForcedDifferent As Boolean
             Dim zChild As Integer = SelectedLoadCase
-            zChild = CheckLinkedDS_Limitations(Project3D.DesignSections, zIparent, MyParent, 0, zForcedDifferent, "maximum", True, False)
+            zChild = CheckLinkedDS_Limitations(MOD_3D_Project.Project3D.DesignSections, zIparent, MyParent, 0, zForcedDifferent, "maximum", True, False)
 
 
             If zForcedDifferent Then
-                Project3D.DesignSections(zChild).Stages(0).GeneralInfo.MaxDepth = MaxDepthInput.Value
-                For i As Integer = 0 To Project3D.DesignSections(zIparent).Stages.Count - 1
-                    Project3D.DesignSections(zChild).Stages(i).GeneralInfo.MaxDepth = Project3D.DesignSections(zChild).Stages(0).GeneralInfo.MaxDepth
+                CountryLookup.Project3D.DesignSections(zChild).Stages(0).GeneralInfo.MaxDepth = MaxDepthInput.Value
+                For i As Integer = 0 To CountryLookup.Project3D.DesignSections(zIparent).Stages.Count - 1
+                    CountryLookup.Project3D.DesignSections(zChild).Stages(i).GeneralInfo.MaxDepth = CountryLookup.Project3D.DesignSections(zChild).Stages(0).GeneralInfo.MaxDepth
                 Next
             End If
 
-            Update_GenTreeStageAssumptions(zIparent, MyParent, Project3D.DesignSections, SectionTree)
+            SummaryTableBuilder.Update_GenTreeStageAssumptions(zIparent, MyParent, CountryLookup.Project3D.DesignSections, SectionTree)
         Catch ex As Exception
 
         End Try
 
-        ExamineAllLinks(zIparent, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(zIparent, CountryLookup.Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
     End Sub
@@ -54,31 +54,31 @@ Partial Public Class FRM_Main
         Dim zIparent As Integer
         Try
             zIparent = SelectedLoadCase
-            zIparent = GetMyDSparent(Project3D.DesignSections, zIparent)
-            Dim MyParent As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
-            Project3D.DesignSections(zIparent).Stages(0).GeneralInfo.DeltaDepth = DeltaDepthInput.Value
-            For i As Integer = 0 To Project3D.DesignSections(zIparent).Stages.Count - 1
-                Project3D.DesignSections(zIparent).Stages(i).GeneralInfo.DeltaDepth = Project3D.DesignSections(zIparent).Stages(0).GeneralInfo.DeltaDepth
+            zIparent = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, zIparent)
+            Dim MyParent As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
+            CountryLookup.Project3D.DesignSections(zIparent).Stages(0).GeneralInfo.DeltaDepth = DeltaDepthInput.Value
+            For i As Integer = 0 To CountryLookup.Project3D.DesignSections(zIparent).Stages.Count - 1
+                CountryLookup.Project3D.DesignSections(zIparent).Stages(i).GeneralInfo.DeltaDepth = CountryLookup.Project3D.DesignSections(zIparent).Stages(0).GeneralInfo.DeltaDepth
             Next
             Dim zForcedDifferent As Boolean
             Dim zChild As Integer = SelectedLoadCase
-            zChild = CheckLinkedDS_Limitations(Project3D.DesignSections, zIparent, MyParent, 0, zForcedDifferent, "depth step", True, False)
+            zChild = CheckLinkedDS_Limitations(MOD_3D_Project.Project3D.DesignSections, zIparent, MyParent, 0, zForcedDifferent, "depth step", True, False)
 
 
             If zForcedDifferent Then
-                Project3D.DesignSections(zChild).Stages(0).GeneralInfo.DeltaDepth = DeltaDepthInput.Value
-                For i As Integer = 0 To Project3D.DesignSections(zIparent).Stages.Count - 1
-                    Project3D.DesignSections(zChild).Stages(i).GeneralInfo.DeltaDepth = Project3D.DesignSections(zChild).Stages(0).GeneralInfo.DeltaDepth
+                CountryLookup.Project3D.DesignSections(zChild).Stages(0).GeneralInfo.DeltaDepth = DeltaDepthInput.Value
+                For i As Integer = 0 To CountryLookup.Project3D.DesignSections(zIparent).Stages.Count - 1
+                    CountryLookup.Project3D.DesignSections(zChild).Stages(i).GeneralInfo.DeltaDepth = CountryLookup.Project3D.DesignSections(zChild).Stages(0).GeneralInfo.DeltaDepth
                 Next
 
             End If
 
-            Update_GenTreeStageAssumptions(zIparent, MyParent, Project3D.DesignSections, SectionTree)
+            SummaryTableBuilder.Update_GenTreeStageAssumptions(zIparent, MyParent, CountryLookup.Project3D.DesignSections, SectionTree)
         Catch ex As Exception
 
         End Try
 
-        ExamineAllLinks(zIparent, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(zIparent, CountryLookup.Project3D.DesignSections)
         refreshViews()
         Me.Invalidate()
     End Sub
@@ -97,7 +97,7 @@ Partial Public Class FRM_Main
     End Sub
     Private Sub BTN_PY_SoilSprings_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles PySoilSpringsButton.Click
         Try
-            Dim frmpy As New FRM_AxialSpringResults(SelectedLoadCase, Project3D.DesignSections(SelectedLoadCase).CurrentStage)
+            Dim frmpy As New FRM_AxialSpringResults(SelectedLoadCase, CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage)
         Catch ex As Exception
             MsgBox(ex.ToString)
         End Try
@@ -109,15 +109,15 @@ Partial Public Class FRM_Main
         addNewDesignSection(nn)
 
         Try
-            nn = DesignSections().GetUpperBound(0)
+            nn = CountryLookup.DesignSections().GetUpperBound(0)
             Dim i As Integer
-            Dim zLast As Integer = Project3D.DesignSections(nn).Stages.Count - 1
-            Project3D.DesignSections(nn).Surcharges.Clear()
+            Dim zLast As Integer = CountryLookup.Project3D.DesignSections(nn).Stages.Count - 1
+            CountryLookup.Project3D.DesignSections(nn).Surcharges.Clear()
             For i = zLast To 1 Step -1
-                Project3D.DesignSections(nn).DeleteStage(Project3D.DesignSections(nn).Stages, i)
+                CountryLookup.Project3D.DesignSections(nn).DeleteStage(CountryLookup.Project3D.DesignSections(nn).Stages, i)
             Next
-            Project3D.DesignSections(nn).CurrentStage = 0
-            Project3D.DesignSections(nn).Nstages = 0
+            CountryLookup.Project3D.DesignSections(nn).CurrentStage = 0
+            CountryLookup.Project3D.DesignSections(nn).Nstages = 0
             AddNewViewForDS(nn)
         Catch ex As Exception
 
@@ -127,7 +127,7 @@ Partial Public Class FRM_Main
     End Sub
     Private Sub btnMoveUp_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles MoveUpButton.Click
         Dim zCap As String
-        If DesignSections().GetUpperBound(0) = 0 Then zCap = "Can Not Move" : MsgBox("There is Only One Design Section.", MsgBoxStyle.OkOnly, zCap) : Exit Sub
+        If CountryLookup.DesignSections().GetUpperBound(0) = 0 Then zCap = "Can Not Move" : MsgBox("There is Only One Design Section.", MsgBoxStyle.OkOnly, zCap) : Exit Sub
         Dim N As Integer = SelectedLoadCase
         If N <= 0 Then
             Exit Sub
@@ -135,11 +135,11 @@ Partial Public Class FRM_Main
         Dim t As Integer = N - 1
 
         zCap = "Confirm Switch Positions"
-        Dim Z As Integer = MsgBox("Switch the position of design section " & N & ": " & Project3D.DesignSections(N).Name & " with " & t & "?",
+        Dim Z As Integer = MsgBox("Switch the position of design section " & N & ": " & CountryLookup.Project3D.DesignSections(N).Name & " with " & t & "?",
                                    MsgBoxStyle.YesNo, zCap)
         If Z = vbYes Then
 
-            MoveDesignSection(Project3D.DesignSections, N, t)
+            SummaryTableBuilder.MoveDesignSection(CountryLookup.Project3D.DesignSections, N, t)
 
             ShowNews = True
             Me.Invalidate()
@@ -147,7 +147,7 @@ Partial Public Class FRM_Main
 
     End Sub
     Private Sub btnMoveDown_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles MoveDownButton.Click
-        Dim nn As Integer = DesignSections().GetUpperBound(0)
+        Dim nn As Integer = CountryLookup.DesignSections().GetUpperBound(0)
         If nn = 0 Then
             Dim ZZcap As String = "Can Not Move"
             MsgBox("There is only one Design Section", MsgBoxStyle.OkOnly, ZZcap)
@@ -157,11 +157,11 @@ Partial Public Class FRM_Main
         If N >= 0 And N < nn Then
             Dim t As Integer = N + 1
             Dim zCap As String = "Confirm Switch Positions"
-            Dim Z As Integer = MsgBox("Switch the position of design section " & N & ": " & Project3D.DesignSections(N).Name & " with " & t & "?",
+            Dim Z As Integer = MsgBox("Switch the position of design section " & N & ": " & CountryLookup.Project3D.DesignSections(N).Name & " with " & t & "?",
                                        MsgBoxStyle.YesNo, zCap)
             If Z = vbYes Then
 
-                MoveDesignSection(Project3D.DesignSections, N, t)
+                SummaryTableBuilder.MoveDesignSection(CountryLookup.Project3D.DesignSections, N, t)
 
                 ShowNews = True
                 refreshViews()
@@ -206,7 +206,7 @@ Partial Public Class FRM_Main
     Private Function HandleWiz(ByRef a As Boolean, ByRef b As Boolean) As Boolean
 
         If a = True Then
-            Dim zUnitSystem As Integer = GeneralInfo.UnitSystem
+            Dim zUnitSystem As Integer = CountryLookup.GeneralInfo.UnitSystem
             Dim FRM_Units As New FRM_UnitsChange(zUnitSystem)
             If FRM_Units.GetVals = False Then
                 Exit Function
@@ -229,9 +229,9 @@ Partial Public Class FRM_Main
             Try
                 Dim zID As Integer = SelectedLoadCase
 
-                Update_TreeALL(SectionTree, False, 0, True)
+                SummaryTableBuilder.Update_TreeALL(SectionTree, False, 0, True)
 
-                UpdateNewGUIdesignSection(Project3D.DesignSections(zID), Project3D.DesignSections(zID).Stages(Project3D.DesignSections(zID).CurrentStage))
+                UpdateNewGUIdesignSection(CountryLookup.Project3D.DesignSections(zID), CountryLookup.Project3D.DesignSections(zID).Stages(CountryLookup.Project3D.DesignSections(zID).CurrentStage))
             Catch ex As Exception
 
             End Try
@@ -259,7 +259,7 @@ Partial Public Class FRM_Main
 
 
             Update_TorqueProfileListElegant(TorqueFactorBox, TorqueFactorProfiles)
-            ResetALLDesignSections(DesignSections())
+            SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections())
             refreshViews()
 
         End If
@@ -269,27 +269,27 @@ Partial Public Class FRM_Main
 
         Try
 
-            Dim zIparent As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim zIparent As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
             Dim mystage As Integer
-            Dim oldStage As Integer = Project3D.DesignSections(zIparent).TorqueFactorProfile
+            Dim oldStage As Integer = CountryLookup.Project3D.DesignSections(zIparent).TorqueFactorProfile
 
             mystage = TorqueFactorBox.SelectedIndex - 1
             If oldStage <> mystage Then
 
-                Project3D.DesignSections(zIparent).TorqueFactorProfile = mystage
+                CountryLookup.Project3D.DesignSections(zIparent).TorqueFactorProfile = mystage
                 TorqueFactorBox.Text = TorqueFactorBox.Items(mystage + 1)
-                If DesignSections().GetUpperBound(0) > 0 Then
+                If CountryLookup.DesignSections().GetUpperBound(0) > 0 Then
                     Dim vbvbvb As String
                     vbvbvb = "This update to the Torque Factor Profile is to apply to All Design Sections?"
 
                     If MsgBox((vbvbvb), MsgBoxStyle.YesNo, AppTitle & " General Project Assumptions") = vbYes Then
 
 
-                        For i As Integer = 0 To Project3D.DesignSections.GetUpperBound(0)
+                        For i As Integer = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
 
 
-                            Project3D.DesignSections(i).TorqueFactorProfile = Project3D.DesignSections(zIparent).TorqueFactorProfile
-                            ResetCalculatedDesignSection(Project3D.DesignSections(i), False)
+                            CountryLookup.Project3D.DesignSections(i).TorqueFactorProfile = CountryLookup.Project3D.DesignSections(zIparent).TorqueFactorProfile
+                            ResetCalculatedDesignSection(MOD_3D_Project.Project3D.DesignSections(i), False)
 
                         Next
                     End If
@@ -311,21 +311,21 @@ Partial Public Class FRM_Main
 
         If MyTabsAreUpdatingNow Then Exit Sub
         Try
-            Dim zIparent As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
+            Dim zIparent As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
 
 
-            Project3D.DesignSections(zIparent).UseCpt = ProfileCheck.Checked
-            Project3D.DesignSections(zIparent).Anchors3(0).Properties.CalculateTorqueCapacityWithFactorLimit = False
+            CountryLookup.Project3D.DesignSections(zIparent).UseCpt = ProfileCheck.Checked
+            CountryLookup.Project3D.DesignSections(zIparent).Anchors3(0).Properties.CalculateTorqueCapacityWithFactorLimit = False
 
-            If DesignSections().GetUpperBound(0) > 0 Then
+            If CountryLookup.DesignSections().GetUpperBound(0) > 0 Then
                 Dim vbvbvb As String
                 vbvbvb = "This Assumption is to apply to All Design Sections?"
 
                 If MsgBox((vbvbvb), MsgBoxStyle.YesNo, AppTitle & " General Project Assumptions") = vbYes Then
 
-                    For i As Integer = 0 To Project3D.DesignSections.GetUpperBound(0)
-                        Project3D.DesignSections(i).UseCpt = Project3D.DesignSections(zIparent).UseCpt
-                        Project3D.DesignSections(i).Anchors3(0).Properties.CalculateTorqueCapacityWithFactorLimit = False
+                    For i As Integer = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
+                        CountryLookup.Project3D.DesignSections(i).UseCpt = CountryLookup.Project3D.DesignSections(zIparent).UseCpt
+                        CountryLookup.Project3D.DesignSections(i).Anchors3(0).Properties.CalculateTorqueCapacityWithFactorLimit = False
                     Next
                 End If
             End If
@@ -341,7 +341,7 @@ Partial Public Class FRM_Main
 #Region "Helix Geometry Button"
 
     Private Sub BTN_StressPoints_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles StressPointsButton.Click
-        Dim myStage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+        Dim myStage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
         Dim frmLocResults As New FRM_HelicalTableResults(SelectedLoadCase, myStage)
     End Sub
     Private Sub TOG_RES_Torque_PressedChanged(ByVal a As Object, ByVal b As System.EventArgs) Handles TorqueResultToggleButton.PressedChanged
@@ -356,36 +356,36 @@ Partial Public Class FRM_Main
 #Region "Capacity flags"
     Private Sub TOG_Distrubance_Clicked(ByVal a As Object, ByVal b As System.EventArgs) Handles DisturbanceToggle.Click
 
-        Dim zIparent As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-        Dim zMyStage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+        Dim zIparent As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+        Dim zMyStage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
         Dim zOKreset As Integer = zMyStage
-        If ApplyToAllStages(Project3D.DesignSections(zIparent)) Then
+        If ApplyToAllStages(CountryLookup.Project3D.DesignSections(zIparent)) Then
             zMyStage = 0
-            zOKreset = Project3D.DesignSections(zIparent).Stages.Count - 1
+            zOKreset = CountryLookup.Project3D.DesignSections(zIparent).Stages.Count - 1
         End If
         For j As Integer = zMyStage To zOKreset
-            Project3D.DesignSections(zIparent).Stages(j).GeneralInfo.ConsiderDisturbanceEffects = DisturbanceToggle.Pressed
+            CountryLookup.Project3D.DesignSections(zIparent).Stages(j).GeneralInfo.ConsiderDisturbanceEffects = DisturbanceToggle.Pressed
         Next
 
 
-        ExamineAllLinks(zIparent, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(zIparent, CountryLookup.Project3D.DesignSections)
         refreshViews()
     End Sub
     Private Sub TOG_tipBearingFactors_Clicked(ByVal a As Object, ByVal b As System.EventArgs) Handles TipBearingFactorsToggle.Click
 
-        Dim zIparent As Integer = GetMyDSparent(Project3D.DesignSections, SelectedLoadCase)
-        Dim zMyStage As Integer = Project3D.DesignSections(SelectedLoadCase).CurrentStage
+        Dim zIparent As Integer = GetMyDSparent(MOD_3D_Project.Project3D.DesignSections, SelectedLoadCase)
+        Dim zMyStage As Integer = CountryLookup.Project3D.DesignSections(SelectedLoadCase).CurrentStage
         Dim zOKreset As Integer = zMyStage
-        If ApplyToAllStages(Project3D.DesignSections(zIparent)) Then
+        If ApplyToAllStages(CountryLookup.Project3D.DesignSections(zIparent)) Then
             zMyStage = 0
-            zOKreset = Project3D.DesignSections(zIparent).Stages.Count - 1
+            zOKreset = CountryLookup.Project3D.DesignSections(zIparent).Stages.Count - 1
         End If
         For j As Integer = zMyStage To zOKreset
-            Project3D.DesignSections(zIparent).Stages(j).GeneralInfo.ConsiderCustomTipResponse = TipBearingFactorsToggle.Pressed
+            CountryLookup.Project3D.DesignSections(zIparent).Stages(j).GeneralInfo.ConsiderCustomTipResponse = TipBearingFactorsToggle.Pressed
         Next
 
 
-        ExamineAllLinks(zIparent, Project3D.DesignSections)
+        SummaryTableBuilder.ExamineAllLinks(zIparent, CountryLookup.Project3D.DesignSections)
         refreshViews()
     End Sub
 #End Region

@@ -18,10 +18,10 @@ Partial Public Class FRM_ModSupport
     Private Sub BTN_ShowCalcs_Click(sender As Object, e As EventArgs) Handles BTN_ShowCalcs.Click
 
 
-        If Project3D.DesignSections(SelectedLoadCase).IsCalculated = True Then
+        If CountryLookup.Project3D.DesignSections(SelectedLoadCase).IsCalculated = True Then
 
             Try
-                Dim Paging As New FRM_XMLcalcReview(SelectedLoadCase, Project3D.DesignSections(SelectedLoadCase).v(Me._criticalIndex).GetXMLcriticalResults(Me._pageCount), HeaderText, "GetXMLcriticalResults")
+                Dim Paging As New FRM_XMLcalcReview(SelectedLoadCase, CountryLookup.Project3D.DesignSections(SelectedLoadCase).v(Me._criticalIndex).GetXMLcriticalResults(Me._pageCount), UnitConversions.HeaderText, "GetXMLcriticalResults")
 
             Catch ex As Exception
 
@@ -57,19 +57,19 @@ Partial Public Class FRM_ModSupport
                 ST = True
                 PM = True
                 AddSec = True
-                If Project3D.DesignSections(SelectedLoadCase).UseSprings = True Then ADV = True
+                If CountryLookup.Project3D.DesignSections(SelectedLoadCase).UseSprings = True Then ADV = True
 
 
             Case 2 'Rakers
                 RK = True
                 PM = True
                 AddSec = True
-                If Project3D.DesignSections(SelectedLoadCase).UseSprings = True Then ADV = True
+                If CountryLookup.Project3D.DesignSections(SelectedLoadCase).UseSprings = True Then ADV = True
 
 
             Case 3 'Slab
                 SL = True
-                If Project3D.DesignSections(SelectedLoadCase).UseSprings = True Then ADV = True
+                If CountryLookup.Project3D.DesignSections(SelectedLoadCase).UseSprings = True Then ADV = True
 
 
             Case 4 'Fixed
@@ -138,7 +138,7 @@ Partial Public Class FRM_ModSupport
             Try
 
 
-                If Project3D.DesignSections(_sectionIndex).UseRightWall = True Then
+                If CountryLookup.Project3D.DesignSections(_sectionIndex).UseRightWall = True Then
                     Dim SupportType As Integer = sender.SelectedIndex
 
                     If SupportType = 2 Or SupportType = 4 Or SupportType = 5 Or SupportType = BaseSupportTypes.Pile Then

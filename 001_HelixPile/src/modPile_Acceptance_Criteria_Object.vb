@@ -404,12 +404,12 @@ Public Class CriterionSettings
 
         Dim D(SplineMyPileSections.MyNHSections(0).nj.GetUpperBound(0) - 1) As Double
         For i = 0 To SplineMyPileSections.MyNHSections(0).nj.GetUpperBound(0) - 1
-            dd = StressPointDistanceFromNodes(i, i + 1, SplineMyPileSections.MyNHSections(Sect))
+            dd = PileAnalysisModule4.StressPointDistanceFromNodes(i, i + 1, SplineMyPileSections.MyNHSections(Sect))
             If Derived_Pile.Sections(SplineMyPileSections.MyNHSections(Sect).LiSeFi(i)).IsTampered Then
-                Dim FyRatio As Object = NonHelicalSections(SplineMyPileSections.MyNHSections(Sect).pj(i)).Fy(SplineMyPileSections.MyNHSections(Sect).Cs(i), Derived_Pile.Sections(SplineMyPileSections.MyNHSections(Sect).LiSeFi(i)).PreviousSection, True) / NonHelicalSections(SplineMyPileSections.MyNHSections(Sect).pj(i)).Fy
-                D(i) = Derived_Pile.Kaxial_NH(NonHelicalSections()(SplineMyPileSections.MyNHSections(Sect).pj(i)), Project, dd, GeneralInfo, ProP, True, FyRatio)
+                Dim FyRatio As Object = CountryLookup.NonHelicalSections(SplineMyPileSections.MyNHSections(Sect).pj(i)).Fy(SplineMyPileSections.MyNHSections(Sect).Cs(i), Derived_Pile.Sections(SplineMyPileSections.MyNHSections(Sect).LiSeFi(i)).PreviousSection, True) / CountryLookup.NonHelicalSections(SplineMyPileSections.MyNHSections(Sect).pj(i)).Fy
+                D(i) = Derived_Pile.Kaxial_NH(CountryLookup.NonHelicalSections()(SplineMyPileSections.MyNHSections(Sect).pj(i)), Project, dd, GeneralInfo, ProP, True, FyRatio)
             Else
-                D(i) = Derived_Pile.Kaxial_NH(NonHelicalSections()(SplineMyPileSections.MyNHSections(Sect).pj(i)), Project, dd, GeneralInfo, ProP, False, Single.NaN)
+                D(i) = Derived_Pile.Kaxial_NH(CountryLookup.NonHelicalSections()(SplineMyPileSections.MyNHSections(Sect).pj(i)), Project, dd, GeneralInfo, ProP, False, Single.NaN)
             End If
             If D(i) > 0.005 Then Lfree = Lfree + 1000 / D(i)
         Next i

@@ -14,7 +14,7 @@ Partial Module Reports
             Try
 
                 ' loop stages of current ds and add sketches and text
-                Dim ds As DesignSection = DesignSections(dsIndex)
+                Dim ds As MOD_DesignSection.DesignSection = MOD_3D_Project.DesignSections(dsIndex)
                 Dim ub As Integer = ds.Stages.GetUpperBound(0)
                 Dim controllingFilename As String = MyProjectFilename
                 ' Keeps the first 5 characters, "..", and the last 60. A 70-character name becomes
@@ -33,24 +33,24 @@ Partial Module Reports
                 Dim ST_data(,) As String
                 ' The depth table depends only on the first stage's setting and reads results from
                 ' the first support only.
-                If DesignSections(dsIndex).Stages(0).HelicalSettings.PerformDepthAnalysis Then
+                If MOD_3D_Project.DesignSections(dsIndex).Stages(0).HelicalSettings.PerformDepthAnalysis Then
                     ST_width(0) = 120
                     ST_width(1) = 120
                     ST_width(2) = 120
                     ' The first index is the column (depth, compression, tension) and the second
                     ' is the row, with row 0 holding the headers. With 10 depths (upper bound 9)
                     ' the array is 3 x 11.
-                    ST_data = New String(2, DesignSections(dsIndex).Supports(0).MyRes.Zdepth.GetUpperBound(0) + 1) {}
+                    ST_data = New String(2, MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.Zdepth.GetUpperBound(0) + 1) {}
                     ST_data(0, 0) = "Depth (" & MOD_3D_Project.GeneralInfo.UnitL & ")"
                     ST_data(1, 0) = "Compression capacity (" & MOD_3D_Project.GeneralInfo.UnitF & ")"
                     ST_data(2, 0) = "Tension capacity (" & MOD_3D_Project.GeneralInfo.UnitF & ")"
 
-                    For i As Integer = 0 To DesignSections(dsIndex).Supports(0).MyRes.Zdepth.GetUpperBound(0)
-                        ST_data(0, i + 1) = CStr(Math.Round(DesignSections(dsIndex).Supports(0).MyRes.Zdepth(i), 3))
+                    For i As Integer = 0 To MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.Zdepth.GetUpperBound(0)
+                        ST_data(0, i + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.Zdepth(i), 3))
                         ' Depth is rounded to 3 decimals, and forces to the project's RoundF
                         ' digits.
-                        ST_data(1, i + 1) = CStr(Math.Round(DesignSections(dsIndex).Supports(0).MyRes.FdepthCOMP(i), Project3D.GeneralInfo.RoundF))
-                        ST_data(2, i + 1) = CStr(Math.Round(DesignSections(dsIndex).Supports(0).MyRes.FdepthTEN(i), Project3D.GeneralInfo.RoundF))
+                        ST_data(1, i + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.FdepthCOMP(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
+                        ST_data(2, i + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.FdepthTEN(i), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
                     Next
 
                     rb.addTable(0, "Table: Min. capacity vs. depth", ST_width, ST_data, BorderSide.All, SECTION_TEXT_FONT, 2, True)
@@ -118,7 +118,7 @@ Partial Module Reports
 
                     ' The origin is moved 30 left and 50 up from the general origin so the sketch
                     ' fits the bitmap.
-                    UpdateExcavationStages(ds, g, 560, 775, ds.Stages(i), ds.MyInfo, ds.GlobalXY, i, ModMain.XoGen - 30, ModMain.ZoGen - 50, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, False, 0, 0)
+                    MOD_DesignSection.UpdateExcavationStages(ds, g, 560, 775, ds.Stages(i), ds.MyInfo, ds.GlobalXY, i, ModMain.XoGen - 30, ModMain.ZoGen - 50, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, False, 0, 0)
 
                     ModMain.Show_XY = Show_XY
                     ModMain.Show_MinMax = Show_MinMax
@@ -143,8 +143,8 @@ Partial Module Reports
                     ' Stamps the sketch with the design section index, the stage name, the
                     ' shortened project file name and today's short date.
                     If useInfoRectInSketches Then
-                        rb.addImage(0, Utils.insertInfoRectangle(bmp, "DS: " & dsIndex & ", " & DesignSections(dsIndex).Stages(i).Name, _
-                                                           Project3D.GeneralInfo.Engineer, Project3D.GeneralInfo.Company, Utils.infoRectOwner, Utils.infoRectVersion, _
+                        rb.addImage(0, Utils.insertInfoRectangle(bmp, "DS: " & dsIndex & ", " & MOD_3D_Project.DesignSections(dsIndex).Stages(i).Name, _
+                                                           MOD_3D_Project.Project3D.GeneralInfo.Engineer, MOD_3D_Project.Project3D.GeneralInfo.Company, Utils.infoRectOwner, Utils.infoRectVersion, _
                                                            controllingFilename, Date.Now.ToShortDateString, ReportContent.getImage("StageSketch", "logo")))
                     Else
                         rb.addImage(0, bmp)
@@ -177,17 +177,17 @@ Partial Module Reports
         Public Shared Function stageSketchesWithSettlementAnalysis(ByRef dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
 
             Dim rb As New XtraReportBuilder()
-            Dim ds As DesignSection
+            Dim ds As MOD_DesignSection.DesignSection
             Dim ub As Integer
             Dim haveSettlementAnalysis As Boolean
 
             Try
 
                 ' loop stages of current ds and add sketches and text
-                ds = DesignSections(dsIndex)
+                ds = MOD_3D_Project.DesignSections(dsIndex)
                 ub = ds.Stages.GetUpperBound(0)
                 For i2 As Integer = 0 To ub
-                    If DesignSections(dsIndex).Stages(0).HelicalSettings.PerformDepthAnalysis Then haveSettlementAnalysis = True
+                    If MOD_3D_Project.DesignSections(dsIndex).Stages(0).HelicalSettings.PerformDepthAnalysis Then haveSettlementAnalysis = True
                 Next
                 ' Jumps to the Catch, so the function returns Nothing and no settlement section is
                 ' produced.
@@ -213,14 +213,14 @@ Partial Module Reports
                     ' Two columns, load and settlement, with row 0 for headers. PYresponse is
                     ' indexed by stage number, so it needs an entry for every stage that reaches
                     ' this line.
-                    Dim ST_data(1, DesignSections(dsIndex).Supports(0).MyRes.PYresponse(i).y.GetUpperBound(0) + 1) As String
+                    Dim ST_data(1, MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.PYresponse(i).y.GetUpperBound(0) + 1) As String
                     ST_data(0, 0) = "Axial load P (" & MOD_3D_Project.GeneralInfo.UnitF & ")"
                     ST_data(1, 0) = "Pile settlement y (" & MOD_3D_Project.GeneralInfo.UnitD & ")"
 
-                    For i2 As Integer = 0 To DesignSections(dsIndex).Supports(0).MyRes.PYresponse(i).y.GetUpperBound(0)
+                    For i2 As Integer = 0 To MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.PYresponse(i).y.GetUpperBound(0)
                         ' Loads are rounded to RoundF digits and settlements to 3 decimals.
-                        ST_data(0, i2 + 1) = CStr(Math.Round(DesignSections(dsIndex).Supports(0).MyRes.PYresponse(i).P(i2), Project3D.GeneralInfo.RoundF))
-                        ST_data(1, i2 + 1) = CStr(Math.Round(DesignSections(dsIndex).Supports(0).MyRes.PYresponse(i).y(i2), 3))
+                        ST_data(0, i2 + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.PYresponse(i).P(i2), MOD_3D_Project.Project3D.GeneralInfo.RoundF))
+                        ST_data(1, i2 + 1) = CStr(Math.Round(MOD_3D_Project.DesignSections(dsIndex).Supports(0).MyRes.PYresponse(i).y(i2), 3))
                     Next
 
                     ' The stage number in the title is the zero-based index i, not the stage name.
@@ -285,7 +285,7 @@ Partial Module Reports
                     ModMain.ShowAxes = False
                     ModMain.ShowGrid = False
 
-                    UpdateExcavationStages(ds, g, 560, 775, ds.Stages(i), ds.MyInfo, ds.GlobalXY, i, ModMain.XoGen - 30, ModMain.ZoGen - 50, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, False, 0, 0)
+                    MOD_DesignSection.UpdateExcavationStages(ds, g, 560, 775, ds.Stages(i), ds.MyInfo, ds.GlobalXY, i, ModMain.XoGen - 30, ModMain.ZoGen - 50, ModMain.Show_InfoOnSide, False, True, ModMain.DrawMyResults, dsIndex, False, False, 0, 0)
 
                     ModMain.Show_XY = Show_XY
                     ModMain.Show_MinMax = Show_MinMax
@@ -308,8 +308,8 @@ Partial Module Reports
                     ModMain.ShowGrid = ShowGrid
 
                     If useInfoRectInSketches Then
-                        rb.addImage(0, Utils.insertInfoRectangle(bmp, "DS: " & dsIndex & ", " & DesignSections(dsIndex).Stages(i).Name, _
-                                                           Project3D.GeneralInfo.Engineer, Project3D.GeneralInfo.Company, Utils.infoRectOwner, Utils.infoRectVersion, _
+                        rb.addImage(0, Utils.insertInfoRectangle(bmp, "DS: " & dsIndex & ", " & MOD_3D_Project.DesignSections(dsIndex).Stages(i).Name, _
+                                                           MOD_3D_Project.Project3D.GeneralInfo.Engineer, MOD_3D_Project.Project3D.GeneralInfo.Company, Utils.infoRectOwner, Utils.infoRectVersion, _
                                                            controllingFilename, Date.Now.ToShortDateString, ReportContent.getImage("StageSketch", "logo")))
                     Else
                         rb.addImage(0, bmp)
@@ -337,7 +337,7 @@ Partial Module Reports
         Public Shared Function stageAssumptions(ByVal dsIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
 
             Dim rb As New XtraReportBuilder()
-            Dim s As DesignSection
+            Dim s As MOD_DesignSection.DesignSection
             Dim data(,) As String = Nothing
 
             Try

@@ -348,16 +348,16 @@ Partial Public Class PileModel
         Dim indexW As Integer = -1
         For Each LayerW As Lsection In this.Sections
 
-            Dim theParent As ParentSection = Project3D.NonHelicalSections(LayerW.NonHelicalIndex)
-            Dim kUnitScalingArea As Double = ((Project3D.GeneralInfo.x) ^ 4.0#)
-            Dim LnodeScaling As Double = ((Project3D.GeneralInfo.x) ^ 2.0#)
-            Dim meterConversion As Double = Project3D.GeneralInfo.x
+            Dim theParent As ParentSection = CountryLookup.Project3D.NonHelicalSections(LayerW.NonHelicalIndex)
+            Dim kUnitScalingArea As Double = ((MOD_3D_Project.Project3D.GeneralInfo.x) ^ 4.0#)
+            Dim LnodeScaling As Double = ((MOD_3D_Project.Project3D.GeneralInfo.x) ^ 2.0#)
+            Dim meterConversion As Double = MOD_3D_Project.Project3D.GeneralInfo.x
             Dim gamma As Double
             ' UnitSystem 0 uses 1 / x² as gamma; any other value uses GeneralInfo.s.
-            If Project3D.GeneralInfo.UnitSystem = 0 Then
-                gamma = 1.0# / ((Project3D.GeneralInfo.x) ^ 2.0#)
+            If MOD_3D_Project.Project3D.GeneralInfo.UnitSystem = 0 Then
+                gamma = 1.0# / ((MOD_3D_Project.Project3D.GeneralInfo.x) ^ 2.0#)
             Else
-                gamma = Project3D.GeneralInfo.s
+                gamma = MOD_3D_Project.Project3D.GeneralInfo.s
             End If
             Dim e As ElasticSection = theParent.getElasticSection(1, LnodeScaling, meterConversion, gamma, kUnitScalingArea, 1 <> 0, 1, 1)
             Dim E_ As Double = e.getE
@@ -366,13 +366,13 @@ Partial Public Class PileModel
             Dim G_ As Double = E_ / (2.0# * (1.0# + 0.25))
             Dim Iy As Double = e.getIy
             Dim iz As Double = e.GetIz
-            Dim A_ As Double = theParent.getA(1 <> 0) * (Project3D.GeneralInfo.x) ^ 2
+            Dim A_ As Double = theParent.getA(1 <> 0) * (MOD_3D_Project.Project3D.GeneralInfo.x) ^ 2
             Dim r_ As Double = Math.Sqrt(Iy ^ 2 + iz ^ 2)
             Dim gammaw1 As Double = 0
             Dim gammaw2 As Double = 0
             Dim pileStressIntegratedelement1 As New FEbeamEuler3D(indexW, New FEnode3D, New FEnode3D, A_, E_, G_, Iy, iz, r_, gammaw1, gammaw2)
             ' Mass uses Concrete(1).g for every section.
-            pileStressIntegratedelement1.Mass = A_ * Project3D.Concrete(1).g
+            pileStressIntegratedelement1.Mass = A_ * CountryLookup.Project3D.Concrete(1).g
             tmpList.Add(pileStressIntegratedelement1)
         Next
 

@@ -81,12 +81,12 @@ Public Class systematicFEMmodel3D
             circleNodes.Add(New MeshNode3D(0, XX(XX.GetUpperBound(0) - j), ZZ(XX.GetUpperBound(0) - j), F.z))
         Next
         ' The modulus is converted by ConvE, or by 1/ConvDX² in unit system 1.
-        Dim Gmod As Double = (GeneralInfo.ConvE)
-        If GeneralInfo.UnitSystem = 1 Then
-            Gmod = 1 / (GeneralInfo.ConvDX ^ 2)
+        Dim Gmod As Double = (MOD_3D_Project.GeneralInfo.ConvE)
+        If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Then
+            Gmod = 1 / (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
         End If
 
-        PilegroupNew.slab = New FEfoundationslab3D(circleNodes, DS, F.x, F.y, F.z, F.T, Concrete(F.ConcMatIndex).E * Gmod, Concrete(F.ConcMatIndex).v, Concrete(F.ConcMatIndex).g, F.IgnorePileCapWeight, F.TreatAsPileRaft)
+        PilegroupNew.slab = New FEfoundationslab3D(circleNodes, DS, F.x, F.y, F.z, F.T, ModMain.Concrete(F.ConcMatIndex).E * Gmod, ModMain.Concrete(F.ConcMatIndex).v, ModMain.Concrete(F.ConcMatIndex).g, F.IgnorePileCapWeight, F.TreatAsPileRaft)
         ' Define the piles 
 
         ' adding the piles to the design section
@@ -519,20 +519,20 @@ Public Class systematicFEMmodel3D
                 ' Project3D.Soils is never written as a material, because recordMaterialsOPENSEES
                 ' starts at 1.
                 For std = 0 To DS.Nstages
-                    Dim TheBoring As Boring
-                    TheBoring = DS.BoringAtX(soilElements.Last.xc, std, Project3D.Soils)
+                    Dim TheBoring As BoringHelpers.Boring
+                    TheBoring = DS.BoringAtX(soilElements.Last.xc, std, MOD_3D_Project.Project3D.Soils)
 
 
 
-                    matId = soilIDAt_XYZ(std, soilElements.Last.xc, soilElements.Last.zc, DS.Stages(std), TheBoring, DS, False)
+                    matId = ModMain.soilIDAt_XYZ(std, soilElements.Last.xc, soilElements.Last.zc, DS.Stages(std), TheBoring, DS, False)
                     If matId > 0 Then Exit For
                 Next
 
-                Dim prop As Soil = Project3D.Soils(matId)
+                Dim prop As Soil = MOD_3D_Project.Project3D.Soils(matId)
 
                 soilElements.Last.matId = matId
                 ' The body force per unit volume points down the z axis, hence the minus sign.
-                soilElements.Last.wz = -prop.gt * GeneralInfo.ConvG
+                soilElements.Last.wz = -prop.gt * MOD_3D_Project.GeneralInfo.ConvG
                 ' Permeabilities are multiplied by 86400 (3600 × 24), turning a per-second value
                 ' into a per-day one. Ky takes Kx, so both horizontal directions share one value.
                 soilElements.Last.Kx = prop.Kx * 3600 * 24
@@ -762,18 +762,18 @@ Public Class systematicFEMmodel3D
 
 
                 ' first thing first. each boring will be different depending on the soil profile. 
-                Dim TheBoring As Boring
+                Dim TheBoring As BoringHelpers.Boring
                 ' For result ids outside 0..8, the node is coloured by the soil found at it. When
                 ' no soil is found, the colour of soil 1 is used.
-                TheBoring = DS.BoringAtX(soilNodes(i).x, stg, Project3D.Soils)
+                TheBoring = DS.BoringAtX(soilNodes(i).x, stg, MOD_3D_Project.Project3D.Soils)
                 ' based on the x coordinate of node find where it intersects with the soil medium center line and then find the soil it has crossed
 
 
-                iiSoil = soilIDAt_XYZ(stg, soilNodes(i).x, soilNodes(i).z, DS.Stages(stg), TheBoring, DS, False)
+                iiSoil = ModMain.soilIDAt_XYZ(stg, soilNodes(i).x, soilNodes(i).z, DS.Stages(stg), TheBoring, DS, False)
                 If iiSoil > 0 Then
-                    coloUR = Project3D.Soils(iiSoil).Color
+                    coloUR = MOD_3D_Project.Project3D.Soils(iiSoil).Color
                 Else
-                    coloUR = Project3D.Soils(1).Color
+                    coloUR = MOD_3D_Project.Project3D.Soils(1).Color
 
                 End If
             End If
@@ -912,15 +912,15 @@ Public Class systematicFEMmodel3D
 
             Else
                 ' first thing first. each boring will be different depending on the soil profile. 
-                Dim TheBoring As Boring
-                TheBoring = DS.BoringAtX(soilNodes(i).x, stg, Project3D.Soils)
+                Dim TheBoring As BoringHelpers.Boring
+                TheBoring = DS.BoringAtX(soilNodes(i).x, stg, MOD_3D_Project.Project3D.Soils)
                 ' based on the x coordinate of node find where it intersects with the soil medium center line and then find the soil it has crossed
 
-                iiSoil = soilIDAt_XYZ(stg, soilNodes(i).x, soilNodes(i).z, DS.Stages(stg), TheBoring, DS, False)
+                iiSoil = ModMain.soilIDAt_XYZ(stg, soilNodes(i).x, soilNodes(i).z, DS.Stages(stg), TheBoring, DS, False)
                 If iiSoil > 0 Then
-                    coloUR = Project3D.Soils(iiSoil).Color
+                    coloUR = MOD_3D_Project.Project3D.Soils(iiSoil).Color
                 Else
-                    coloUR = Project3D.Soils(1).Color
+                    coloUR = MOD_3D_Project.Project3D.Soils(1).Color
 
                 End If
             End If
@@ -1013,26 +1013,26 @@ Public Class systematicFEMmodel3D
         PrintLine(1, "")
         PrintLine(1, "#ND materials")
 
-        Dim iend As Integer = Project3D.Soils.Count
+        Dim iend As Integer = MOD_3D_Project.Project3D.Soils.Count
 
         ' lading those spesific sections
         For istd = 1 To iend - 1
-            If Project3D.Soils(istd).Model = 0 Then ' Drucker Prager
+            If MOD_3D_Project.Project3D.Soils(istd).Model = 0 Then ' Drucker Prager
                 Dim alpha As Double = 1.0
-                Dim E As Double = Project3D.Soils(istd).E
-                Dim v As Double = Project3D.Soils(istd).v
+                Dim E As Double = MOD_3D_Project.Project3D.Soils(istd).E
+                Dim v As Double = MOD_3D_Project.Project3D.Soils(istd).v
                 ' Bulk and shear moduli come from E and v: K = E/(3(1-2v)) and G = E/(2(1+v)).
                 ' With E = 30000 and v = 0.3, K = 25000 and G ≈ 11538. v must stay below 0.5, or K
                 ' divides by zero.
                 Dim K As Double = E / 3 / (1 - 2 * v)
                 Dim G As Double = E / 2 / (1 + v)
-                Dim c As Double = Project3D.Soils(istd).c
+                Dim c As Double = MOD_3D_Project.Project3D.Soils(istd).c
                 ' The friction angle is stored in degrees; dividing by 360 and multiplying by 2π
                 ' gives radians (30° → 0.5236).
-                Dim FR As Double = (Project3D.Soils(istd).FR) / 360 * 2 * Math.PI
+                Dim FR As Double = (MOD_3D_Project.Project3D.Soils(istd).FR) / 360 * 2 * Math.PI
                 ' This angle, in degrees, is the larger of min(10, FR) and FRpeak − FRcv. With FR
                 ' 30, FRpeak 38 and FRcv 33, it is max(10, 5) = 10°.
-                Dim FR_pre_Failure As Double = Math.Max(Math.Min(10, Project3D.Soils(istd).FR), Project3D.Soils(istd).FRpeak - Project3D.Soils(istd).FRcv) / 360 * 2 * Math.PI
+                Dim FR_pre_Failure As Double = Math.Max(Math.Min(10, MOD_3D_Project.Project3D.Soils(istd).FR), MOD_3D_Project.Project3D.Soils(istd).FRpeak - MOD_3D_Project.Project3D.Soils(istd).FRcv) / 360 * 2 * Math.PI
                 Dim DP1 As Double
                 Dim DP2 As Double
                 Dim DP3 As Double
@@ -1050,35 +1050,35 @@ Public Class systematicFEMmodel3D
                 ' The material tag is the soil index istd, which is the matId stored on the soil
                 ' elements.
                 PrintLine(1, "nDMaterial DruckerPrager " & istd & " " & K & " " & G & " " & DP1 & " " & DP2 & " " & DP3 & " 0 0 0 0 0 0 0")
-            ElseIf Project3D.Soils(istd).Model = 1 Or Project3D.Soils(istd).Model = 2 Then 'HSS
+            ElseIf MOD_3D_Project.Project3D.Soils(istd).Model = 1 Or MOD_3D_Project.Project3D.Soils(istd).Model = 2 Then 'HSS
                 ' The HSS branches double E before deriving K and G.
-                Dim E As Double = Project3D.Soils(istd).E * 2.0
-                Dim v As Double = Project3D.Soils(istd).v
+                Dim E As Double = MOD_3D_Project.Project3D.Soils(istd).E * 2.0
+                Dim v As Double = MOD_3D_Project.Project3D.Soils(istd).v
                 Dim KK As Double = E / 3 / (1 - 2 * v)
                 Dim G As Double = E / 2 / (1 + v)
-                Dim c As Double = Project3D.Soils(istd).c
-                Dim FR As Double = (Project3D.Soils(istd).FR) / 360 * 2 * Math.PI
-                Dim Pref As Double = Project3D.Soils(istd).Pref
-                Dim m As Double = Project3D.Soils(istd).m
+                Dim c As Double = MOD_3D_Project.Project3D.Soils(istd).c
+                Dim FR As Double = (MOD_3D_Project.Project3D.Soils(istd).FR) / 360 * 2 * Math.PI
+                Dim Pref As Double = MOD_3D_Project.Project3D.Soils(istd).Pref
+                Dim m As Double = MOD_3D_Project.Project3D.Soils(istd).m
                 If FR = 0 Then
                     ' With no friction, or for undrained soil of type 1 below, the
                     ' pressure-independent model is used, with c or Su as the strength.
                     PrintLine(1, "nDMaterial PressureIndependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & c & " " & 0.1 & " ")
                 Else
-                    If Project3D.Soils(istd).SoilType = 1 And Project3D.Soils(istd).IsUndrained = True Then
-                        PrintLine(1, "nDMaterial PressureIndependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & Project3D.Soils(istd).Su & " " & 0.1 & " ")
+                    If MOD_3D_Project.Project3D.Soils(istd).SoilType = 1 And MOD_3D_Project.Project3D.Soils(istd).IsUndrained = True Then
+                        PrintLine(1, "nDMaterial PressureIndependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & MOD_3D_Project.Project3D.Soils(istd).Su & " " & 0.1 & " ")
                     Else ' For  sandy material: input parameters (1)-(11)
                         Dim peakShearStrain As Double = 0.07
                         Dim refPress As Double = 0.4
                         Dim pressDependCoe As Double = 2.0
 
-                        PrintLine(1, "nDMaterial PressureDependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & Project3D.Soils(istd).FR & " " & 0.1 & " " & Pref & " " & m & "  27 " & peakShearStrain & " " & refPress & " " & pressDependCoe & " 0 0 0 20 0.6 0.9 0.02 0.7 101 " & c)
+                        PrintLine(1, "nDMaterial PressureDependMultiYield " & istd & " " & 3 & " 0 " & " " & G & " " & KK & " " & MOD_3D_Project.Project3D.Soils(istd).FR & " " & 0.1 & " " & Pref & " " & m & "  27 " & peakShearStrain & " " & refPress & " " & pressDependCoe & " 0 0 0 20 0.6 0.9 0.02 0.7 101 " & c)
                     End If
 
                 End If
-            ElseIf Project3D.Soils(istd).Model = 3 Then ' elastic isotropic
+            ElseIf MOD_3D_Project.Project3D.Soils(istd).Model = 3 Then ' elastic isotropic
                 ' The trailing 0 is the mass density.
-                PrintLine(1, "nDMaterial ElasticIsotropic " & istd & " " & Project3D.Soils(istd).E & " " & Project3D.Soils(istd).v & " " & 0)
+                PrintLine(1, "nDMaterial ElasticIsotropic " & istd & " " & MOD_3D_Project.Project3D.Soils(istd).E & " " & MOD_3D_Project.Project3D.Soils(istd).v & " " & 0)
             End If
 
         Next
@@ -1257,13 +1257,13 @@ Public Class systematicFEMmodel3D
         recordConstraintsOPENSEES()
 
         ' activate the plasticity conditions
-        Dim iend As Integer = Project3D.Soils.Count
+        Dim iend As Integer = MOD_3D_Project.Project3D.Soils.Count
 
         For istd = 1 To iend - 1
             ' In OpenSees, updateMaterialStage 0 runs the multi-yield materials elastically.
             ' Gravity is solved in that state; stage 1 below then switches them to plastic, and
             ' the model is analysed again under the same loads.
-            If Project3D.Soils(istd).Model = 1 Or Project3D.Soils(istd).Model = 2 Then 'HSS
+            If MOD_3D_Project.Project3D.Soils(istd).Model = 1 Or MOD_3D_Project.Project3D.Soils(istd).Model = 2 Then 'HSS
                 PrintLine(1, "updateMaterialStage -material " & istd & " -stage 0")
             End If
         Next
@@ -1280,7 +1280,7 @@ Public Class systematicFEMmodel3D
 
         ' Manage the HSS stresses
         For istd = 1 To iend - 1
-            If Project3D.Soils(istd).Model = 1 Or Project3D.Soils(istd).Model = 2 Then 'HSS
+            If MOD_3D_Project.Project3D.Soils(istd).Model = 1 Or MOD_3D_Project.Project3D.Soils(istd).Model = 2 Then 'HSS
                 PrintLine(1, "updateMaterialStage -material " & istd & " -stage 1")
             End If
         Next
@@ -1406,7 +1406,7 @@ Public Class systematicFEMmodel3D
         ' on number 1.
         FileOpen(2, tclsaveDir & "disphist.out", OpenMode.Output)
         For i = 1 To lateralinfo.DX.GetUpperBound(0) + 1
-            PrintLine(2, lateralinfo.DX(i - 1) * GeneralInfo.ConvDX)
+            PrintLine(2, lateralinfo.DX(i - 1) * MOD_3D_Project.GeneralInfo.ConvDX)
         Next
         FileClose(2)
         recordPushoverANalysisOpesnees(ControlNodeid, lateralinfo.PushoverDOF + 1, lateralinfo.DX.GetUpperBound(0) + 1, lateralinfo.PushoverDOF, lateralinfo.UseCustomTolerance, lateralinfo.CustomTolerancePercent, tclsaveDir)
@@ -1531,41 +1531,41 @@ Public Class systematicFEMmodel3D
         SoilResults.Dy.Clear()
         SoilResults.Dz.Clear()
         Dim filename As String = tclsaveDir & "dispSoilFEM" & stgID & ".txt"
-        WaitFileToOpen(tclsaveDir & "dispSoilFEM" & stgID & ".txt", 0.1, 1.5)
-        WaitIfFileExists(tclsaveDir & "dispSoilFEM" & stgID & ".txt", 0.1, 1.5)
+        ModMain.WaitFileToOpen(tclsaveDir & "dispSoilFEM" & stgID & ".txt", 0.1, 1.5)
+        ModMain.WaitIfFileExists(tclsaveDir & "dispSoilFEM" & stgID & ".txt", 0.1, 1.5)
         Dim file As New IO.StreamReader(filename)
         Dim line() As String
         Dim ii As Integer = 0
         Do Until file.EndOfStream
             line = file.ReadLine.Split(New String() {" ", "   "}, StringSplitOptions.RemoveEmptyEntries)
             ' Values are converted by ConvLD. The list position matches the position in soilNodes.
-            SoilResults.Dx.Add(CDbl(line(0)) * GeneralInfo.ConvLD)
-            SoilResults.Dy.Add(CDbl(line(1)) * GeneralInfo.ConvLD)
-            SoilResults.Dz.Add(CDbl(line(2)) * GeneralInfo.ConvLD)
+            SoilResults.Dx.Add(CDbl(line(0)) * MOD_3D_Project.GeneralInfo.ConvLD)
+            SoilResults.Dy.Add(CDbl(line(1)) * MOD_3D_Project.GeneralInfo.ConvLD)
+            SoilResults.Dz.Add(CDbl(line(2)) * MOD_3D_Project.GeneralInfo.ConvLD)
 
             ii += 1
         Loop
         file.Dispose()
         ' Green-field displacements are subtracted line by line. Both files must list the same
         ' nodes in the same order.
-        WaitFileToOpen(tclsaveDir & "dispSoilFEMGF.txt", 0.1, 1.5)
-        WaitIfFileExists(tclsaveDir & "dispSoilFEMGF.txt", 0.1, 1.5)
+        ModMain.WaitFileToOpen(tclsaveDir & "dispSoilFEMGF.txt", 0.1, 1.5)
+        ModMain.WaitIfFileExists(tclsaveDir & "dispSoilFEMGF.txt", 0.1, 1.5)
         filename = tclsaveDir & "dispSoilFEMGF.txt"
         file = New IO.StreamReader(filename)
         ii = 0
         Do Until file.EndOfStream
             line = file.ReadLine.Split(New String() {" ", "   "}, StringSplitOptions.RemoveEmptyEntries)
-            SoilResults.Dx(ii) -= CDbl(line(0)) * GeneralInfo.ConvLD
-            SoilResults.Dy(ii) -= CDbl(line(1)) * GeneralInfo.ConvLD
-            SoilResults.Dz(ii) -= CDbl(line(2)) * GeneralInfo.ConvLD
+            SoilResults.Dx(ii) -= CDbl(line(0)) * MOD_3D_Project.GeneralInfo.ConvLD
+            SoilResults.Dy(ii) -= CDbl(line(1)) * MOD_3D_Project.GeneralInfo.ConvLD
+            SoilResults.Dz(ii) -= CDbl(line(2)) * MOD_3D_Project.GeneralInfo.ConvLD
             ii += 1
         Loop
         file.Dispose()
         SoilResults.getDuMinMax()
 
         ''get stresses
-        WaitFileToOpen(tclsaveDir & "stressSoilFEM" & stgID & ".txt", 0.1, 1.5)
-        WaitIfFileExists(tclsaveDir & "stressSoilFEM" & stgID & ".txt", 0.1, 1.5)
+        ModMain.WaitFileToOpen(tclsaveDir & "stressSoilFEM" & stgID & ".txt", 0.1, 1.5)
+        ModMain.WaitIfFileExists(tclsaveDir & "stressSoilFEM" & stgID & ".txt", 0.1, 1.5)
 
         filename = tclsaveDir & "stressSoilFEM" & stgID & ".txt"
         file = New IO.StreamReader(filename)

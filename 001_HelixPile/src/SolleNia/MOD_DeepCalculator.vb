@@ -17,7 +17,7 @@ Partial Module MOD_DeepCalculator
 
             If F.SideWalls.Count = 0 Then Return
 
-            Dim MySt As Stage = DS.Stages(MyN)
+            Dim MySt As MOD_StageClass.Stage = DS.Stages(MyN)
             Dim x() As Double
             Dim y() As Double
             F.GenerateCoordinatePath(x, y)
@@ -133,7 +133,7 @@ Partial Module MOD_DeepCalculator
 
             If F.SideWalls.Count = 0 Then Return
 
-            Dim MySt As Stage = DS.Stages(MyN)
+            Dim MySt As MOD_StageClass.Stage = DS.Stages(MyN)
             Dim x() As Double
             Dim y() As Double
             F.GenerateCoordinatePath(x, y)
@@ -479,9 +479,9 @@ Partial Module MOD_DeepCalculator
 
             Dim dirFlowToStr As Double = F.FlowDirectionCalcRAD(WWaveStability)
 
-            Dim planPts As New List(Of Node)
+            Dim planPts As New List(Of NodeTools.Node)
             For Each pw As PerimeterWall In F.SideWalls
-                planPts.Add(New Node With {.X = ((pw.N1.X + pw.N2.X) * 0.5), .Y = ((pw.N1.Y + pw.N2.Y) * 0.5)})
+                planPts.Add(New NodeTools.Node With {.X = ((pw.N1.X + pw.N2.X) * 0.5), .Y = ((pw.N1.Y + pw.N2.Y) * 0.5)})
             Next
             TransformCoordinatesXrefNodes(planPts, F.X, F.Y, DEG(dirFlowToStr), False)
             Dim minX As Double = planPts(0).X
