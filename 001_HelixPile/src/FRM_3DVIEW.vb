@@ -173,12 +173,12 @@ Public Class FRM_3DVIEW
 
                     Select Case CountryLookup.Project3D.DesignSections(currentds).FemModel.CurrentStage
                         Case 1
-                            Project3D.DesignSections(currentds).FemModel.render3DFEMmesh(currentStage)
+                            CountryLookup.Project3D.DesignSections(currentds).FemModel.render3DFEMmesh(currentStage)
 
                         Case 2
-                            If Project3D.DesignSections(currentds).FemModel.IsCalculated(currentStage) Then
-                                Project3D.DesignSections(currentds).FemModel.render3DFEMpost(currentStage)
-                                render2Dcomponents(Project3D.DesignSections(currentds).FemModel, False)
+                            If CountryLookup.Project3D.DesignSections(currentds).FemModel.IsCalculated(currentStage) Then
+                                CountryLookup.Project3D.DesignSections(currentds).FemModel.render3DFEMpost(currentStage)
+                                render2Dcomponents(CountryLookup.Project3D.DesignSections(currentds).FemModel, False)
                             End If
                     End Select
 
@@ -247,16 +247,16 @@ Public Class FRM_3DVIEW
 
                     Select Case CountryLookup.Project3D.DesignSections(currentds).FemModel.CurrentStage
                         Case 1
-                            Project3D.DesignSections(currentds).FemModel.render3DFEMmesh(currentStage)
+                            CountryLookup.Project3D.DesignSections(currentds).FemModel.render3DFEMmesh(currentStage)
                         Case 2
-                            If Project3D.DesignSections(currentds).FemModel.IsCalculated(currentStage) Then
+                            If CountryLookup.Project3D.DesignSections(currentds).FemModel.IsCalculated(currentStage) Then
 
 
-                                Project3D.DesignSections(currentds).FemModel.render3DFEMpost(currentStage)
+                                CountryLookup.Project3D.DesignSections(currentds).FemModel.render3DFEMpost(currentStage)
 
-                                renderMNQpiles(Project3D.DesignSections(currentds).Footings(0), currentds)
+                                renderMNQpiles(CountryLookup.Project3D.DesignSections(currentds).Footings(0), currentds)
 
-                                render2Dcomponents(Project3D.DesignSections(currentds).FemModel, False)
+                                render2Dcomponents(CountryLookup.Project3D.DesignSections(currentds).FemModel, False)
 
                             End If
 
@@ -396,7 +396,7 @@ Public Class FRM_3DVIEW
                             Try
                                 Dim scalocal = 0.05 * currentfooting.Piles(Eachpile).pile.oen.Li(currentfooting.Piles(Eachpile).pile.oen.Li.Count - 1).Lf
 
-                                renderPlotMQdxNonFEM(currentfooting.Piles(Eachpile).pile.record.Forces(currentStage).X, currentfooting.Piles(Eachpile).pile.record.Forces(currentStage).Y, currentfooting.Piles(Eachpile).pile.record.Forces(currentStage).Z, currentfooting.Piles(Eachpile).pile.record.Forces(currentStage), scalocal, MemberFlags, Project3D.DesignSections(currentDS).PileCapResults)
+                                renderPlotMQdxNonFEM(currentfooting.Piles(Eachpile).pile.record.Forces(currentStage).X, currentfooting.Piles(Eachpile).pile.record.Forces(currentStage).Y, currentfooting.Piles(Eachpile).pile.record.Forces(currentStage).Z, currentfooting.Piles(Eachpile).pile.record.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentDS).PileCapResults)
                             Catch ex As Exception
 
                             End Try
@@ -412,7 +412,7 @@ Public Class FRM_3DVIEW
                             Try
                                 Dim scalocal = 0.05 * currentfooting.Piles(Eachpile).pile.oen.Li(currentfooting.Piles(Eachpile).pile.oen.Li.Count - 1).Lf
 
-                                renderPlotMQdx(currentfooting.Piles(Eachpile).pile.record.Forces(currentStage).Fx, currentfooting.Piles(Eachpile).pile.record.Forces(currentStage).Fy, currentfooting.Piles(Eachpile).pile.record.Forces(currentStage).Fz, currentfooting.Piles(Eachpile).pile.record.Forces(currentStage), scalocal, MemberFlags, Project3D.DesignSections(currentDS).PileCapResults)
+                                renderPlotMQdx(currentfooting.Piles(Eachpile).pile.record.Forces(currentStage).Fx, currentfooting.Piles(Eachpile).pile.record.Forces(currentStage).Fy, currentfooting.Piles(Eachpile).pile.record.Forces(currentStage).Fz, currentfooting.Piles(Eachpile).pile.record.Forces(currentStage), scalocal, MemberFlags, CountryLookup.Project3D.DesignSections(currentDS).PileCapResults)
                             Catch ex As Exception
 
                             End Try
@@ -507,12 +507,12 @@ Public Class FRM_3DVIEW
             End If
             Select Case CountryLookup.Project3D.DesignSections(currentds).FemModel.CurrentStage
                 Case 1
-                    Project3D.DesignSections(currentds).FemModel.update3DFEMmesh(stageLocal)
+                    CountryLookup.Project3D.DesignSections(currentds).FemModel.update3DFEMmesh(stageLocal)
 
                 Case 2
-                    If Project3D.DesignSections(currentds).FemModel.IsCalculated(stageLocal) Then
-                        Project3D.DesignSections(currentds).FemModel.readResults(stageLocal)
-                        Project3D.DesignSections(currentds).FemModel.update3DFEMpost(stageLocal)
+                    If CountryLookup.Project3D.DesignSections(currentds).FemModel.IsCalculated(stageLocal) Then
+                        CountryLookup.Project3D.DesignSections(currentds).FemModel.readResults(stageLocal)
+                        CountryLookup.Project3D.DesignSections(currentds).FemModel.update3DFEMpost(stageLocal)
                     End If
             End Select
         Else
@@ -551,12 +551,12 @@ Public Class FRM_3DVIEW
             End If
             Select Case CountryLookup.Project3D.DesignSections(currentds).FemModel.CurrentStage
                 Case 1
-                    Project3D.DesignSections(currentds).FemModel.update3DFEMmesh(stageLocal)
+                    CountryLookup.Project3D.DesignSections(currentds).FemModel.update3DFEMmesh(stageLocal)
 
                 Case 2
-                    If Project3D.DesignSections(currentds).FemModel.IsCalculated(stageLocal) Then
-                        Project3D.DesignSections(currentds).FemModel.readResults(stageLocal)
-                        Project3D.DesignSections(currentds).FemModel.update3DFEMpost(stageLocal)
+                    If CountryLookup.Project3D.DesignSections(currentds).FemModel.IsCalculated(stageLocal) Then
+                        CountryLookup.Project3D.DesignSections(currentds).FemModel.readResults(stageLocal)
+                        CountryLookup.Project3D.DesignSections(currentds).FemModel.update3DFEMpost(stageLocal)
                     End If
             End Select
         ElseIf CountryLookup.Project3D.DesignSections(currentds).Footings.Count > 0 Then

@@ -16,7 +16,7 @@ Public Class FRM_ForeCastingSettings
         LimitDistanceCheckBox.Checked = SoilParams.LimitDistance
 
 
-        If PROJECT3D.GeneralInfo.UnitSystem = 1 Then
+        If MOD_3D_Project.PROJECT3D.GeneralInfo.UnitSystem = 1 Then
             Dim MaxDistance As Double = Math.Round(SoilParams.MaxDistanceKM / lenFt, 0)
             Me.MaxDistanceTextBox.Text = MaxDistance
         Else
@@ -34,7 +34,7 @@ Public Class FRM_ForeCastingSettings
             SoilParams.ToleranceForSuGoodData = ToleranceTextBox.Text
             SoilParams.AllowOnlyExactPileType = ExactPileTypeCheckBox.Checked
 
-            If PROJECT3D.GeneralInfo.UnitSystem = 1 Then
+            If MOD_3D_Project.PROJECT3D.GeneralInfo.UnitSystem = 1 Then
                 Dim MaxDistance As Double = Me.MaxDistanceTextBox.Text
                 SoilParams.MaxDistanceKM = MaxDistance * lenFt
             Else

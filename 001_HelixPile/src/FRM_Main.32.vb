@@ -42,12 +42,12 @@ Partial Public Class FRM_Main
         Dim modlist As New List(Of String)
         For Each filePath As String In xmlFiles
             OpenAFile(filePath)
-            Wait(2000)
+            UnitConversions.Wait(2000)
             If CountryLookup.Project3D.GeneralInfo.UnitSystem = enumDisplayUnitType.Metric Then
                 If CountryLookup.Project3D.CheckPileSectionsForStrengthConsistencyMetric(enumDisplayUnitType.Metric) Then
                     modlist.Add(filePath)
                     SummaryTableBuilder.SaveXMLFileProject(filePath)
-                    Wait(2000)
+                    UnitConversions.Wait(2000)
                 End If
             End If
         Next

@@ -104,21 +104,21 @@ Partial Public Class FRM_Reports
 
         'Just add selected items in each list
         'doesn't need to be ordered
-        If designSections IsNot Nothing Then
+        If CountryLookup.designSections IsNot Nothing Then
 
-            For i As Integer = designSections.GetLowerBound(0) To designSections.GetUpperBound(0)
+            For i As Integer = CountryLookup.designSections.GetLowerBound(0) To CountryLookup.designSections.GetUpperBound(0)
                 'assume that it won't be deleted, negating requirement for unique ID
-                oNode = ModelTree.Nodes.Add("S" & i, designSections(i).Name)
-                oNode.Checked = designSections(i).IncludeInReport
+                oNode = ModelTree.Nodes.Add("S" & i, CountryLookup.designSections(i).Name)
+                oNode.Checked = CountryLookup.designSections(i).IncludeInReport
                 oNode.Tag = New ModelElement(i, -1)
-                If designSections(i).IsCalculated = False Then
+                If CountryLookup.designSections(i).IsCalculated = False Then
                     oNode.Text = oNode.Text & " ~"
                 End If
-                If designSections(i).Stages IsNot Nothing Then
-                    Dim nofstages As Integer = designSections(i).GetNumberOfStages()
-                    For j As Integer = nofstages To designSections(i).Stages.Count - 1
+                If CountryLookup.designSections(i).Stages IsNot Nothing Then
+                    Dim nofstages As Integer = CountryLookup.designSections(i).GetNumberOfStages()
+                    For j As Integer = nofstages To CountryLookup.designSections(i).Stages.Count - 1
                         Dim oStgNode As TreeNode = oNode.Nodes.Add("S" & i & "St" & j, "Stage " & j)
-                        oStgNode.Checked = designSections(i).Stages(j).IncludeInReport
+                        oStgNode.Checked = CountryLookup.designSections(i).Stages(j).IncludeInReport
                         oStgNode.Tag = New ModelElement(i, j)
                     Next
                 End If

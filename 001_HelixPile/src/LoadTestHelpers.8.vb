@@ -260,7 +260,7 @@ Partial Module LoadTestHelpers
 
                 End If
 
-                If project3D.et IsNot Nothing AndAlso MyBoring.et.Length > 0 Then
+                If CountryLookup.project3D.et IsNot Nothing AndAlso MyBoring.et.Length > 0 Then
                     Dim additionalLateraladditionalCompressionIndices As New List(Of Integer)
 
                     For ii As Integer = 0 To CountryLookup.LoadTestRecordsLat().GetUpperBound(0)

@@ -244,12 +244,12 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
         Public Shared Function GetTotalSideWallLoad(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer) As NodeTools.NODE
-            Dim tot As New NODE()
+            Dim tot As New NodeTools.NODE()
             If F.IsActive(MyN) = False Then Return tot
             If F.UseSideWalls = False Then Return tot
             For Each w As PerimeterWall In F.SideWalls
                 For Each ww In w.RES
-                    Dim t1 As New NODE
+                    Dim t1 As New NodeTools.NODE
                     t1 = ww.CalculateTotalForceXY(MyN, 0)
                     tot.X += t1.X
                     tot.Y += t1.Y
@@ -262,7 +262,7 @@ Partial Module MOD_DeepCalculator
         ''' -1. A load along +X gives X = -1, Y = -1.
         ''' </summary>
         Public Shared Function GetFootingDrivingDirectionsXY(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer) As NodeTools.NODE
-            Dim DirXY As New NODE
+            Dim DirXY As New NodeTools.NODE
             Dim RotXY As Double = GetFootingLoadingDirection(F, MyN)
             DirXY.X = Math.Cos(RotXY)
             DirXY.Y = Math.Sin(RotXY)

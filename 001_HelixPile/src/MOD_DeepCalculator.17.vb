@@ -583,7 +583,7 @@ Partial Module MOD_DeepCalculator
 
             ' Strip width 0.5 by default, 0.2 in the other unit systems
 
-            Dim S1 As New SurCharge
+            Dim S1 As New MOD_Surcharges.SurCharge
             Dim Alpha As Double = 0.5
             If P3.GeneralInfo.UnitSystem > 1 Then Alpha = 0.2
             S1.RedimPreserveStages(MyN)

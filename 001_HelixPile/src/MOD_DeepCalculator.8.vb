@@ -62,7 +62,7 @@ Partial Module MOD_DeepCalculator
 
                 ' The surface elevation at the wall X for this stage decides which springs are
                 ' active.
-                Dim ysurfaceL As Double = Y_surfaceGeneral(Myi, MyW.RES.X, DS)
+                Dim ysurfaceL As Double = ModMain.Y_surfaceGeneral(Myi, MyW.RES.X, DS)
                 For MyJ = 0 To MyW.Nd
 
 

@@ -92,7 +92,7 @@ Partial Module MOD_DesignSection
         MOD_LoadTest.LoadTestRecords = Nothing
         GFRP_Materials.Clear()
         Dim tfs As MOD_Helical.TorqueFactorProfile
-        SPT_Analysis_Settings = New MOD_SPT.SPT_Bearing_Analysis(GeneralInfo)
+        SPT_Analysis_Settings = New MOD_SPT.SPT_Bearing_Analysis(MOD_3D_Project.GeneralInfo)
         PlateInstallationDisturb = New PlateDisturbanceFactors
         Dim pilesettlementcrit As New PileSettlementAcceptance
         Call pilesettlementcrit.SetDefaultCriteria(PileSettlementCriteria, MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)

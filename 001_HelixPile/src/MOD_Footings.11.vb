@@ -236,7 +236,7 @@ Partial Module MOD_Footings
 
             Dim PTSATVECTOR As List(Of Node3D)
             ' AngREF is in degrees and is converted for the line search.
-            PTSATVECTOR = ReturnListOfInterectionsAlongLinePath(New NODE With {.X = Me.x, .Y = Me.y}, RAD(AngREF))
+            PTSATVECTOR = ReturnListOfInterectionsAlongLinePath(New NodeTools.NODE With {.X = Me.x, .Y = Me.y}, RAD(AngREF))
             If PTSATVECTOR.Count = 0 Then
                 Return Nothing
             ElseIf PTSATVECTOR.Count = 1 Then

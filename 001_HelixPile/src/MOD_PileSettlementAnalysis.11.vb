@@ -156,7 +156,7 @@ Partial Module MOD_PileSettlementAnalysis
             Else
                 Select Case ModMain.NonHelicalSections(NHsectionID).SectionType
                     Case 3 'H pile section
-                        If NonHelicalSections(NHsectionID).getSteelBeamType() = 0 Then
+                        If ModMain.NonHelicalSections(NHsectionID).getSteelBeamType() = 0 Then
                             Fstatic_Geometry = 5
                         Else
                             Fstatic_Geometry = 0
@@ -170,7 +170,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Case 4 'CYL pile
                         Fstatic_Geometry = 1
                     Case Else
-                        If NonHelicalSections(NHsectionID).getExternalMaterial() = 1 Then
+                        If ModMain.NonHelicalSections(NHsectionID).getExternalMaterial() = 1 Then
                             Fstatic_Geometry = 2  'concrete fillec pipe
                         Else
                             Fstatic_Geometry = 0

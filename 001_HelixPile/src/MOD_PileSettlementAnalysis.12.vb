@@ -350,16 +350,16 @@ Partial Module MOD_PileSettlementAnalysis
                     If SL1.FR > 0 And N60_NoDepthCor >= 0 And Zdepth >= 0 And SPTindex >= 0 Then
                         Dim MySettlement As New FHWA_CFA_Methods
                         ' FR is in degrees, so it is converted to radians for this call.
-                        Ko = MySettlement.FHWA_Ksands_Nspt(N60_NoDepthCor, Zdepth, [Project3D].GeneralInfo, SL1.FR * Math.PI / 180)
+                        Ko = MySettlement.FHWA_Ksands_Nspt(N60_NoDepthCor, Zdepth, MOD_3D_Project.[Project3D].GeneralInfo, SL1.FR * Math.PI / 180)
                     End If
                 Case 5
                     If (MyL1 >= 0) Then Ko = MyB.Ko(MyL1)
                     If (SL1.SoilType = SoilType.SANDSILT Or SL1.SoilType = SoilType.UNDEFINED) Then
                         Dim MySettlement As New FHWA_CFA_Methods
-                        Ko = MySettlement.FHWA_KsandsSilts_Alt(SL1, Zdepth, [Project3D].GeneralInfo, MySVE, f_NC_SOILS:=False)
+                        Ko = MySettlement.FHWA_KsandsSilts_Alt(SL1, Zdepth, MOD_3D_Project.[Project3D].GeneralInfo, MySVE, f_NC_SOILS:=False)
                     ElseIf SL1.FR > 0 And N60_NoDepthCor >= 0 And Zdepth >= 0 And SPTindex >= 0 AndAlso SL1.SoilType = SoilType.SAND Then
                         Dim MySettlement As New FHWA_CFA_Methods
-                        Ko = MySettlement.FHWA_Ksands_Nspt(N60_NoDepthCor, Zdepth, [Project3D].GeneralInfo, SL1.FR * Math.PI / 180)
+                        Ko = MySettlement.FHWA_Ksands_Nspt(N60_NoDepthCor, Zdepth, MOD_3D_Project.[Project3D].GeneralInfo, SL1.FR * Math.PI / 180)
                     End If
                 Case 6
                     If (MyL1 >= 0) Then Ko = MyB.Ko(MyL1)
@@ -367,7 +367,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim MySettlement As New FHWA_CFA_Methods
                         ' The current Ko is passed in and replaced. SL1 is ByRef, so setting c to
                         ' zero below changes the caller's soil.
-                        Ko = MySettlement.FHWA_DDpiles_KsandsSilts_n60(N60_NoDepthCor, SL1, [Project3D].GeneralInfo, Ko, MySVE, f_NC_SOILS:=False)
+                        Ko = MySettlement.FHWA_DDpiles_KsandsSilts_n60(N60_NoDepthCor, SL1, MOD_3D_Project.[Project3D].GeneralInfo, Ko, MySVE, f_NC_SOILS:=False)
 
                         If SL1.SoilType = SoilType.UNDEFINED Or SL1.SoilType = SoilType.SANDSILT Then
                             SL1.c = 0
@@ -390,14 +390,14 @@ Partial Module MOD_PileSettlementAnalysis
                     If SPTindex >= 0 Then
                         If SL1.SoilType = SoilType.SAND Or SL1.SoilType = SoilType.UNDEFINED Or SL1.SoilType = SoilType.SANDSILT Then
                             Dim MySettlement As New FHWA_DRILLED_PILE_METHODS
-                            Ko = MySettlement.FHWA_1999_BetaSands(N60_NoDepthCor, MyL1, [Project3D].GeneralInfo, SL1.SoilType, HAS_EXTERNAL_CASING, SL1.PercentGravel)
+                            Ko = MySettlement.FHWA_1999_BetaSands(N60_NoDepthCor, MyL1, MOD_3D_Project.[Project3D].GeneralInfo, SL1.SoilType, HAS_EXTERNAL_CASING, SL1.PercentGravel)
                         End If
                     End If
 
                     If SPTindex >= 0 Then
                         If SL1.SoilType = SoilType.ROCK1 And SL1.c = 0 And H.Soil_EstimateOCR_FromSPT Then
                             'potrei usare anche le formule di CALTRANS cosi avrei anche Ko
-                            Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, [Project3D].GeneralInfo, SPT_is_REFUSAL:=False)
+                            Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, MOD_3D_Project.[Project3D].GeneralInfo, SPT_is_REFUSAL:=False)
                         End If
 
                     End If
@@ -414,15 +414,15 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim KDKD As Double
                         Dim Kd As Double
 
-                        K_delta = Norlund.Norlund_DeltaByFriction_for_PileType(Vpile, NorlundPileType, [Project3D].GeneralInfo)
+                        K_delta = Norlund.Norlund_DeltaByFriction_for_PileType(Vpile, NorlundPileType, MOD_3D_Project.[Project3D].GeneralInfo)
 
-                        Kd = Norlund.getKdvalues(HP, SL1.FR, NorlundPileType, Vpile, omega, [Project3D].GeneralInfo)
+                        Kd = Norlund.getKdvalues(HP, SL1.FR, NorlundPileType, Vpile, omega, MOD_3D_Project.[Project3D].GeneralInfo)
 
 
                         ' A K_delta of exactly 1 takes a correction factor of 1 without looking it
                         ' up.
                         If K_delta <> 1 Then
-                            KDKD = Norlund.getCdValues(SL1.FR, K_delta, [Project3D].GeneralInfo)
+                            KDKD = Norlund.getCdValues(SL1.FR, K_delta, MOD_3D_Project.[Project3D].GeneralInfo)
                         Else
                             KDKD = 1
                         End If
@@ -444,15 +444,15 @@ Partial Module MOD_PileSettlementAnalysis
                             ' Uncased shafts use the CALTRANS Ko with uncorrected N60; cased
                             ' shafts use FHWA_1999_BetaSands with N60_NoDepthCor.
                             If Not HAS_EXTERNAL_CASING Then
-                                Ko = funz.CALTRANS_CohesionlessSideResistanceDrilledShafts_Ko(MySVE, [Project3D].GeneralInfo, Zdepth, N60, SL1.SoilType)
+                                Ko = funz.CALTRANS_CohesionlessSideResistanceDrilledShafts_Ko(MySVE, MOD_3D_Project.[Project3D].GeneralInfo, Zdepth, N60, SL1.SoilType)
                             Else
                                 If SL1.SoilType = SoilType.SAND Or SL1.SoilType = SoilType.UNDEFINED Or SL1.SoilType = SoilType.SANDSILT Then
-                                    Ko = funz.FHWA_1999_BetaSands(N60_NoDepthCor, MyL1, [Project3D].GeneralInfo, SL1.SoilType, HAS_EXTERNAL_CASING, SL1.PercentGravel)
+                                    Ko = funz.FHWA_1999_BetaSands(N60_NoDepthCor, MyL1, MOD_3D_Project.[Project3D].GeneralInfo, SL1.SoilType, HAS_EXTERNAL_CASING, SL1.PercentGravel)
                                 End If
 
                                 If SL1.SoilType = SoilType.ROCK1 And SL1.c = 0 And H.Soil_EstimateOCR_FromSPT Then
                                     'potrei usare anche le formule di CALTRANS cosi avrei anche Ko
-                                    Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, [Project3D].GeneralInfo, SPT_is_REFUSAL:=False)
+                                    Ko = MODsoils.Estimate_IGM_Koi_FHWA_1999(N60_NoDepthCor, MySVE, SL1.FR, MOD_3D_Project.[Project3D].GeneralInfo, SPT_is_REFUSAL:=False)
                                 End If
                             End If
                         End If

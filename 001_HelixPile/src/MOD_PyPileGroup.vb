@@ -347,7 +347,7 @@ Module MOD_PyPileGroup
             Dim reader As IO.StreamReader
             Dim infoline() As String
             ModMain.WaitFileToOpen(tclSaveDir & "dispSlab" & foundationid & ".txt", 0.1F, 1.5F)
-            WaitifFileExists(tclSaveDir & "dispSlab" & foundationid & ".txt", 0.1F, 1.5F)
+            ModMain.WaitifFileExists(tclSaveDir & "dispSlab" & foundationid & ".txt", 0.1F, 1.5F)
             reader = New IO.StreamReader(tclSaveDir & "dispSlab" & foundationid & ".txt")
             Dim i As Integer
             i = 0
@@ -380,7 +380,7 @@ Module MOD_PyPileGroup
 
                 meshresults.areas = slab.calculateAreas
                 ModMain.WaitFileToOpen(tclSaveDir & "raftstressSlab" & foundationid & ".txt", 0.1F, 1.5F)
-                WaitifFileExists(tclSaveDir & "raftstressSlab" & foundationid & ".txt", 0.1F, 1.5F)
+                ModMain.WaitifFileExists(tclSaveDir & "raftstressSlab" & foundationid & ".txt", 0.1F, 1.5F)
                 reader = New IO.StreamReader(tclSaveDir & "raftstressSlab" & foundationid & ".txt")
                 i = 0
                 While Not reader.EndOfStream()
@@ -406,7 +406,7 @@ Module MOD_PyPileGroup
             End If
 
             ModMain.WaitFileToOpen(tclSaveDir & "stressSlab" & foundationid & ".txt", 0.1F, 1.5F)
-            WaitifFileExists(tclSaveDir & "stressSlab" & foundationid & ".txt", 0.1F, 1.5F)
+            ModMain.WaitifFileExists(tclSaveDir & "stressSlab" & foundationid & ".txt", 0.1F, 1.5F)
             reader = New IO.StreamReader(tclSaveDir & "stressSlab" & foundationid & ".txt")
             i = 0
             While Not reader.EndOfStream()
@@ -464,7 +464,7 @@ Module MOD_PyPileGroup
             If ispushover Then
                 MyScratch.WriteMSG("j.1 Read Pushover results: " & tclSaveDir & "PushOver.out")
                 ModMain.WaitFileToOpen(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
-                WaitifFileExists(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
+                ModMain.WaitifFileExists(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
                 AnalysisFileIO.getPushoverFYpilegroup(tclSaveDir, meshresults, 0)
                 If deb = False Then
                     My.Computer.FileSystem.DeleteFile(tclSaveDir & "PushoverOut.out")
@@ -483,7 +483,7 @@ Module MOD_PyPileGroup
             Dim reader As IO.StreamReader
             Dim infoline() As String
             ModMain.WaitFileToOpen(tclSaveDir & "eigen" & eigenmode & "Slab" & foundationid & ".txt", 0.1F, 1.5F)
-            WaitifFileExists(tclSaveDir & "eigen" & eigenmode & "Slab" & foundationid & ".txt", 0.1F, 1.5F)
+            ModMain.WaitifFileExists(tclSaveDir & "eigen" & eigenmode & "Slab" & foundationid & ".txt", 0.1F, 1.5F)
             reader = New IO.StreamReader(tclSaveDir & "eigen" & eigenmode & "Slab" & foundationid & ".txt")
             Dim i As Integer
             i = 0
@@ -508,7 +508,7 @@ Module MOD_PyPileGroup
             Dim reader As IO.StreamReader
             Dim infoline() As String
             ModMain.WaitFileToOpen(tclSaveDir & "stressCapsprings.txt", 0.1F, 1.5F)
-            WaitifFileExists(tclSaveDir & "stressCapsprings.txt", 0.1F, 1.5F)
+            ModMain.WaitifFileExists(tclSaveDir & "stressCapsprings.txt", 0.1F, 1.5F)
             reader = New IO.StreamReader(tclSaveDir & "stressCapsprings.txt")
             Dim i As Integer
             i = 0
@@ -535,7 +535,7 @@ Module MOD_PyPileGroup
             Dim reader As IO.StreamReader
             Dim infoline() As String
             ModMain.WaitFileToOpen(tclSaveDir & "dispSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
-            WaitifFileExists(tclSaveDir & "dispSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
+            ModMain.WaitifFileExists(tclSaveDir & "dispSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
             reader = New IO.StreamReader(tclSaveDir & "dispSlab" & foundationid & "dyn" & dynId & ".txt")
             Dim i As Integer
             i = 0
@@ -562,7 +562,7 @@ Module MOD_PyPileGroup
 
                 Dim areas As List(Of Double) = slab.calculateAreas
                 ModMain.WaitFileToOpen(tclSaveDir & "raftstressSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
-                WaitifFileExists(tclSaveDir & "raftstressSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
+                ModMain.WaitifFileExists(tclSaveDir & "raftstressSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
                 reader = New IO.StreamReader(tclSaveDir & "raftstressSlab" & foundationid & "dyn" & dynId & ".txt")
                 i = 0
                 While Not reader.EndOfStream()
@@ -583,7 +583,7 @@ Module MOD_PyPileGroup
             End If
 
             ModMain.WaitFileToOpen(tclSaveDir & "stressSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
-            WaitifFileExists(tclSaveDir & "stressSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
+            ModMain.WaitifFileExists(tclSaveDir & "stressSlab" & foundationid & "dyn" & dynId & ".txt", 0.1F, 1.5F)
             reader = New IO.StreamReader(tclSaveDir & "stressSlab" & foundationid & "dyn" & dynId & ".txt")
             i = 0
             While Not reader.EndOfStream()
@@ -636,7 +636,7 @@ Module MOD_PyPileGroup
             If ispushover Then
                 MyScratch.WriteMSG("j.1 Read Pushover results: " & tclSaveDir & "PushOver.out")
                 ModMain.WaitFileToOpen(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
-                WaitifFileExists(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
+                ModMain.WaitifFileExists(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
                 AnalysisFileIO.getPushoverFYpilegroup(tclSaveDir, meshresults, 0)
                 If deb = False Then
                     My.Computer.FileSystem.DeleteFile(tclSaveDir & "PushoverOut.out")

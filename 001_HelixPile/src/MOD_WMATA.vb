@@ -34,8 +34,8 @@ Module MOD_WMATA
             End If
 
 
-            Dim InterSections As New List(Of NODE)
-            Dim TEMPNODE As NODE
+            Dim InterSections As New List(Of NodeTools.NODE)
+            Dim TEMPNODE As NodeTools.NODE
             Dim AngleVector1 As Double
 
             'I place it two feet below to determine if it is within bearing capacity line

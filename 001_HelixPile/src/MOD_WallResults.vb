@@ -1393,7 +1393,7 @@ hell_2:         SmoothingBoolean = False
             teta = RES.xAxisRAD
             F1 = Math.Cos(teta)
             F2 = Math.Sin(teta)
-            Return New NODE With {.X = F * F1, .Y = F * F2}
+            Return New NodeTools.NODE With {.X = F * F1, .Y = F * F2}
         End Function
 
     End Class

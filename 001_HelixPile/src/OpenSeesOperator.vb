@@ -472,8 +472,8 @@ Module OpenSeesOperator
                     stress.PYpileRES(i).RY = stringa(2)
 
                     ' Only translations are scaled by ConvLD; RY stays in solver units.
-                    stress.PYpileRES(i).DX *= generalInfo.ConvLD
-                    stress.PYpileRES(i).DZ *= generalInfo.ConvLD
+                    stress.PYpileRES(i).DX *= MOD_3D_Project.generalInfo.ConvLD
+                    stress.PYpileRES(i).DZ *= MOD_3D_Project.generalInfo.ConvLD
 
                     i += 1
                 Else
@@ -482,8 +482,8 @@ Module OpenSeesOperator
                     stress.PYpileRES(i).DZ = stringa(1) * Math.Cos(angle * 2 * Math.PI / 360) + stringa(0) * Math.Sin(angle * 2 * Math.PI / 360)
                     stress.PYpileRES(i).RY = stringa(2)
 
-                    stress.PYpileRES(i).DX *= generalInfo.ConvLD
-                    stress.PYpileRES(i).DZ *= generalInfo.ConvLD
+                    stress.PYpileRES(i).DX *= MOD_3D_Project.generalInfo.ConvLD
+                    stress.PYpileRES(i).DZ *= MOD_3D_Project.generalInfo.ConvLD
 
                     i += 1
                 End If
@@ -578,7 +578,7 @@ Module OpenSeesOperator
                 PY(i).Fx = stringa(0)
                 ' Force is kept as read; displacement is divided by ConvDX, whereas the
                 ' displacement readers multiply by ConvLD.
-                PY(i).Dx = stringa(1) / generalInfo.ConvDX
+                PY(i).Dx = stringa(1) / MOD_3D_Project.generalInfo.ConvDX
 
                 i += 1
             Loop
@@ -688,9 +688,9 @@ Module OpenSeesOperator
                 stress.PYpileRES(i).DZ = Math.Round(stress.PYpileRES(i).DZ, 12)
 
 
-                stress.PYpileRES(i).DX *= generalInfo.ConvLD
-                stress.PYpileRES(i).DY *= generalInfo.ConvLD
-                stress.PYpileRES(i).DZ *= generalInfo.ConvLD
+                stress.PYpileRES(i).DX *= MOD_3D_Project.generalInfo.ConvLD
+                stress.PYpileRES(i).DY *= MOD_3D_Project.generalInfo.ConvLD
+                stress.PYpileRES(i).DZ *= MOD_3D_Project.generalInfo.ConvLD
                 i += 1
 
             Loop
@@ -752,9 +752,9 @@ Module OpenSeesOperator
                 stress.PYpileRES(i).DZ = Math.Round(stress.PYpileRES(i).DZ, 12)
 
 
-                stress.PYpileRES(i).DX *= generalInfo.ConvLD
-                stress.PYpileRES(i).DY *= generalInfo.ConvLD
-                stress.PYpileRES(i).DZ *= generalInfo.ConvLD
+                stress.PYpileRES(i).DX *= MOD_3D_Project.generalInfo.ConvLD
+                stress.PYpileRES(i).DY *= MOD_3D_Project.generalInfo.ConvLD
+                stress.PYpileRES(i).DZ *= MOD_3D_Project.generalInfo.ConvLD
                 i += 1
 
             Loop
@@ -788,9 +788,9 @@ Module OpenSeesOperator
                 stress.PYpileRESDyn(tid)(i).DZ = Math.Round(stress.PYpileRESDyn(tid)(i).DZ, 12)
 
 
-                stress.PYpileRESDyn(tid)(i).DX *= generalInfo.ConvLD
-                stress.PYpileRESDyn(tid)(i).DY *= generalInfo.ConvLD
-                stress.PYpileRESDyn(tid)(i).DZ *= generalInfo.ConvLD
+                stress.PYpileRESDyn(tid)(i).DX *= MOD_3D_Project.generalInfo.ConvLD
+                stress.PYpileRESDyn(tid)(i).DY *= MOD_3D_Project.generalInfo.ConvLD
+                stress.PYpileRESDyn(tid)(i).DZ *= MOD_3D_Project.generalInfo.ConvLD
                 i += 1
 
             Loop
@@ -824,9 +824,9 @@ Module OpenSeesOperator
                 stress.PYpileRESDyn(tid)(i).DZ = Math.Round(stress.PYpileRESDyn(tid)(i).DZ, 12)
 
 
-                stress.PYpileRESDyn(tid)(i).DX *= generalInfo.ConvLD
-                stress.PYpileRESDyn(tid)(i).DY *= generalInfo.ConvLD
-                stress.PYpileRESDyn(tid)(i).DZ *= generalInfo.ConvLD
+                stress.PYpileRESDyn(tid)(i).DX *= MOD_3D_Project.generalInfo.ConvLD
+                stress.PYpileRESDyn(tid)(i).DY *= MOD_3D_Project.generalInfo.ConvLD
+                stress.PYpileRESDyn(tid)(i).DZ *= MOD_3D_Project.generalInfo.ConvLD
                 i += 1
 
             Loop

@@ -109,7 +109,7 @@ Partial Module Reports
                             TS(7, SL + 2) = "EXP"
                             ' The Double is converted implicitly to the String cell. The exponent
                             ' keeps 3 decimals, the other values keep 2.
-                            TS(9, SL + 2) = Math.Round(Project3D.Soils(ii).m, 3)
+                            TS(9, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).m, 3)
                         Case 2      'subgrade
                             TS(7, SL + 2) = "SUB"
                         Case 3
@@ -200,27 +200,27 @@ Partial Module Reports
                         Select Case MOD_3D_Project.Project3D.Soils(ii).PYmodel
                             Case 0      'sand API
                                 modelS = "Sand API"
-                                TS3(2, SL + 2) = Math.Round(Project3D.Soils(ii).kReese, Project3D.GeneralInfo.RoundF)
+                                TS3(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).kReese, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                             Case 1      'sand Reese
-                                TS3(2, SL + 2) = Math.Round(Project3D.Soils(ii).kReese, Project3D.GeneralInfo.RoundF)
+                                TS3(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).kReese, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                                 modelS = "Sand Reese"
                             Case 2      'silt
-                                TS3(2, SL + 2) = Math.Round(Project3D.Soils(ii).kReese, Project3D.GeneralInfo.RoundF)
+                                TS3(2, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).kReese, MOD_3D_Project.Project3D.GeneralInfo.RoundF)
                                 modelS = "Silt Reese"
                             Case 6      'soft clay
-                                TS3(3, SL + 2) = Project3D.Soils(ii).e50
+                                TS3(3, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).e50
                                 modelS = "Soft clay"
                             Case 3      'clay / no water
-                                TS3(3, SL + 2) = Project3D.Soils(ii).e50
+                                TS3(3, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).e50
                                 modelS = "Stiff clay no free water"
                             Case 4      'clay - with water
-                                TS3(3, SL + 2) = Project3D.Soils(ii).e50
+                                TS3(3, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).e50
                                 modelS = "Stiff clay free water"
                             Case 5      'soft rock
                                 modelS = "Soft rock"
-                                TS3(4, SL + 2) = Math.Round(Project3D.Soils(ii).RockQu, 3)
-                                TS3(5, SL + 2) = Project3D.Soils(ii).RQD
-                                TS3(6, SL + 2) = Project3D.Soils(ii).Krm
+                                TS3(4, SL + 2) = Math.Round(MOD_3D_Project.Project3D.Soils(ii).RockQu, 3)
+                                TS3(5, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).RQD
+                                TS3(6, SL + 2) = MOD_3D_Project.Project3D.Soils(ii).Krm
                             Case Else           '(no action)
                         End Select
                         TS3(1, SL + 2) = modelS

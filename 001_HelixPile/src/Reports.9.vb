@@ -107,14 +107,14 @@ Partial Module Reports
                         TABLE(5, j + 2) = "-" : TABLE(6, j + 2) = "-"
                         Select Case ModMain.HelicalAnchors(usedAnchors(i)).PlateShape
                             Case PlateShapeConst.Circular, PlateShapeConst.Square
-                                TABLE(1, j + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).MyPlates(j).Dh, 2).ToString
+                                TABLE(1, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).Dh, 2).ToString
                             Case PlateShapeConst.DoubleRectangular
-                                TABLE(1, j + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).MyPlates(j).Dh, 2).ToString
-                                TABLE(5, j + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
+                                TABLE(1, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).Dh, 2).ToString
+                                TABLE(5, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
                             Case PlateShapeConst.Rectangular
                                 TABLE(1, j + 2) = "-"
-                                TABLE(5, j + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
-                                TABLE(6, j + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
+                                TABLE(5, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
+                                TABLE(6, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
                         End Select
                     Next
                     Call REP1.addTable(0, Widths, TABLE, DevExpress.XtraPrinting.BorderSide.All Or DevExpress.XtraPrinting.BorderSide.Left Or DevExpress.XtraPrinting.BorderSide.Right, TABLE_FONT, 2, True)

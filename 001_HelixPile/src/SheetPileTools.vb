@@ -249,7 +249,7 @@ Module SheetPileTools
         Dim l As Integer
         Try
             While FileBusy = True
-                Wait(0.2)
+                UnitConversions.Wait(0.2)
             End While
             FileBusy = True
             FileNo = FreeFile()
@@ -273,7 +273,7 @@ Module SheetPileTools
                     IsFileOpen = CByte(True)
                     Exit Do
                 Catch ex As Exception
-                    Wait(0.4)
+                    UnitConversions.Wait(0.4)
                 End Try
                 trial += 1
             Loop Until trial > 10
@@ -337,7 +337,7 @@ Module SheetPileTools
 
 
             While FileBusy = True
-                Wait(0.4)
+                UnitConversions.Wait(0.4)
             End While
 
             Dim str7, strTotal As String
@@ -355,7 +355,7 @@ Module SheetPileTools
                     IsFileOpen = CByte(True)
                     Exit Do
                 Catch ex As Exception
-                    Wait(0.4)
+                    UnitConversions.Wait(0.4)
                 End Try
                 trial += 1
             Loop Until trial > 2
@@ -467,7 +467,7 @@ Module SheetPileTools
         Dim l As Integer
         Try
             While FileBusy = True
-                Wait(0.4)
+                UnitConversions.Wait(0.4)
             End While
             FileBusy = True
             FileNo = FreeFile()
@@ -492,7 +492,7 @@ Module SheetPileTools
                     IsFileOpen = CByte(True)
                     Exit Do
                 Catch ex As Exception
-                    Wait(0.4)
+                    UnitConversions.Wait(0.4)
                 End Try
                 trial += 1
             Loop Until trial > 2
@@ -549,7 +549,7 @@ Module SheetPileTools
         Dim l As Integer
         Try
             While FileBusy = True
-                Wait(0.4)
+                UnitConversions.Wait(0.4)
             End While
             FileBusy = True
             FileNo = FreeFile()
@@ -574,7 +574,7 @@ Module SheetPileTools
                     IsFileOpen = CByte(True)
                     Exit Do
                 Catch ex As Exception
-                    Wait(0.4)
+                    UnitConversions.Wait(0.4)
                 End Try
                 trial += 1
             Loop Until trial > 10

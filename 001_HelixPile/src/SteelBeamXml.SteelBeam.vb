@@ -204,7 +204,7 @@ Partial Module SteelBeamXml
             fileNum = 1
 
             Do While IsFileBusy
-                Call Wait(25)
+                Call UnitConversions.Wait(25)
             Loop
 
             Try
@@ -217,7 +217,7 @@ Partial Module SteelBeamXml
                     Call FileOpen(fileNum, fileName, OpenMode.Input)
                     Exit Do
                 Catch ex As Exception
-                    Call Wait(25)
+                    Call UnitConversions.Wait(25)
                 End Try
             Loop
 

@@ -54,7 +54,7 @@ Partial Friend Module SteelBeamXml
             System_Number = 1
 
             While IsFileBusy = True
-                Wait(25)
+                UnitConversions.Wait(25)
             End While
             Try
                 FileClose(System_Number)
@@ -66,7 +66,7 @@ Partial Friend Module SteelBeamXml
                     FileOpen(System_Number, BeamPath, OpenMode.Input) 'Open as Input and defined as system_number
                     Exit Do
                 Catch ex As Exception
-                    Wait(25)
+                    UnitConversions.Wait(25)
                 End Try
             Loop
 

@@ -21,7 +21,7 @@ Partial Module SummaryTableBuilder
         CountryLookup.Project3D.GFRP_Materials.Clear()
 
         Dim DefaultTorqueFactors As CodeTables.TorqueFactorProfile
-        SptAnalysis.Analysis = New SptAnalysis.SPT_Bearing_Analysis(GeneralInfo())
+        SptAnalysis.Analysis = New SptAnalysis.SPT_Bearing_Analysis(CountryLookup.GeneralInfo())
         CodeTables.PileHandler = New FactorTable
         Call New CriterionSettings().SetDefaultCriteria(PileSettlementCriteria, CountryLookup.Project3D.GeneralInfo.UnitSystem)
         DefaultTorqueFactors = New CodeTables.TorqueFactorProfile
