@@ -809,14 +809,14 @@ Public Class FRM_DrawPlanNew
                 Select Case detectedKind
                     Case 1 'Footing
                         'ask for re-calculations
-                        If UnitConversions.IsCalculated = True Then
+                        If IsCalculated = True Then
                             Dim AskMsg As String = "If you move the within tolerance footing's position then" + vbCrLf + "all stages' web loads should be calculated again."
                             Beep()
                             Dim AskRecal As MsgBoxResult = MsgBox(AskMsg, MsgBoxStyle.YesNo, "Footing Placement")
                             If AskRecal <> MsgBoxResult.Yes Then Exit Sub
 
 
-                            UnitConversions.IsCalculated = False
+                            IsCalculated = False
                             SummaryTableBuilder.ResetCalculatedDesignSection(CountryLookup.DesignSections(sectionIndex), False)
                         End If
                         FootingModule.Footings(detectedFooting).CenterX = nx

@@ -275,7 +275,7 @@ Public Class FRM_EditLineLoad
       Dim MyResult As Integer
 
 
-      If UnitConversions.IsCalculated Then
+      If IsCalculated Then
 
          If UnitConversions.StageCount = 1 Then
             MyResult = MsgBox("Saving data " & System.Environment.NewLine & " This will invalidate all results", MsgBoxStyle.OkCancel, AppTitle & ", Prestations")

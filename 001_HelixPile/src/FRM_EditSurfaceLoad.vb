@@ -174,7 +174,7 @@ Public Class FRM_EditSurfaceLoad
 
     Private Sub BTNOk_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles OkButton.Click
 
-        If UnitConversions.IsCalculated Then
+        If IsCalculated Then
             Dim Resp As Integer
             If UnitConversions.StageCount = 0 Then
                 Resp = MsgBox("Existing results will be deleted." & _
@@ -192,7 +192,7 @@ Public Class FRM_EditSurfaceLoad
             End If
             If Resp = vbYes Then
                 GetValues = True
-                UnitConversions.IsCalculated = False
+                IsCalculated = False
                 CountryLookup.DesignSections(myStageParent).Stages(CountryLookup.DesignSections(myStageParent).CurrentStage).IsCalculated = False
             End If
         Else

@@ -168,7 +168,7 @@ Public Class FRM_Geotextiles
     End Sub
 
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles OkButton.Click
-        If UnitConversions.IsCalculated Then
+        If IsCalculated Then
             Dim answer As Integer
             If UnitConversions.StageCount = 1 Then
                 answer = MsgBox("Warning, the section has been calculate. If you change the relative terrain geometry the results may be incorrect or missing." & vbCrLf & vbCrLf _

@@ -71,7 +71,7 @@ Partial Public Class FRM_Helical
         End Try
     End Sub
     Private Sub BTNOk_Click(sender As Object, e As System.EventArgs) Handles OkButton.Click
-        If UnitConversions.IsCalculated = True Then
+        If IsCalculated = True Then
             Dim k As Integer
             If AppState.StageCount = 1 Then k = CInt(MsgBox("" & "new tiebacks", MsgBoxStyle.OkCancel, AppState.AppTitle & "")) Else k = CInt(MsgBox("new" & "s will not be saved ", MsgBoxStyle.OkCancel, AppState.AppTitle & ""))
             If k = vbOK Then

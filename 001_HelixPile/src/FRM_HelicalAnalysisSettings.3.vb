@@ -3,7 +3,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
 
     Private Sub BTNOk_Click(a As Object, b As System.EventArgs) Handles OkButton.Click
         Dim strR As String
-        If UnitConversions.IsCalculated Then
+        If IsCalculated Then
             Dim G As Integer
             If UnitConversions.StageCount = 1 Then
                 strR = NL + "Analysis results are not cleared with the new limiting methods."

@@ -153,11 +153,11 @@ Public Class FRM_LinearLoading
 
     Private Sub CHBX_isdynamic_CheckedChanged(sender As Object, e As EventArgs) Handles DynamicExcitationCheckBox.CheckedChanged
         If DynamicExcitationCheckBox.Checked Then
-            If DynamicExcitation.TimeHistoryMultipliers.Count = 0 Then
+            If TimeHistoryMultiplierStore.TimeHistoryMultipliers.Count = 0 Then
                 MsgBox("No time histories yet. 'Add New' need to be edited.", 27)
                 Dim TH_frm As New FRM_timeHistory
                 TH_frm.ShowDialog()
-                If DynamicExcitation.TimeHistoryMultipliers.Count = 0 Then
+                If TimeHistoryMultiplierStore.TimeHistoryMultipliers.Count = 0 Then
                     DynamicExcitationCheckBox.Checked = False 'return if there is no time history, set to 0
                     Exit Sub
                 End If
@@ -184,8 +184,8 @@ Public Class FRM_LinearLoading
     End Sub
     Sub updateTimeHistoriesCombo()
         MultiplierCombo.Items.Clear()
-        For i = 0 To DynamicExcitation.TimeHistoryMultipliers.Count - 1
-            MultiplierCombo.Items.Add(DynamicExcitation.TimeHistoryMultipliers(i).name)
+        For i = 0 To TimeHistoryMultiplierStore.TimeHistoryMultipliers.Count - 1
+            MultiplierCombo.Items.Add(TimeHistoryMultiplierStore.TimeHistoryMultipliers(i).name)
         Next
     End Sub
 

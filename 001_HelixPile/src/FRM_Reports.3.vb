@@ -312,8 +312,8 @@ Partial Public Class FRM_Reports
 
         InitFormLocale()
 
-        If ReportModule.LogoImage IsNot Nothing Then
-            imgReportLogo.Image = Image.FromHbitmap(ReportModule.LogoImage.GetHbitmap)
+        If LogoImage IsNot Nothing Then
+            imgReportLogo.Image = Image.FromHbitmap(LogoImage.GetHbitmap)
         End If
 
         If Not defaultTemplateInitialized Then

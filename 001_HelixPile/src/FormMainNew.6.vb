@@ -32,7 +32,7 @@ Partial Public Class FormMainNew
                 str = "Find nearest point " & vbCr & vbCr
                 str = str & "OK for change, Cancel for undo"
                 If ActionCode >= 0 Then '<---ActionCode was assigned in MouseDown event
-                    If UnitConversions.IsCalculated Then
+                    If IsCalculated Then
                         If MsgBox(str, 1, "Attention") <> 1 Then
                             ActionCode = -1 : RedrawPending = False : Exit Sub
                         Else

@@ -72,7 +72,7 @@ Partial Module MOD_DesignSection
     ''' </summary>
     Sub GetFromXML(ByRef WorkingDir As String)
 
-        ModMain.IsCalculated = False
+        IsCalculated = False
 
         Dim V As Xml.XmlNodeList
         Dim xe As Xml.XmlNode

@@ -418,7 +418,7 @@ Partial Module MOD_DesignSection
         Dim i As Integer
         ' The global calculated flag is cleared before the delete, so it is cleared even if the
         ' delete fails.
-        ModMain.IsCalculated = False
+        IsCalculated = False
         Try
             DS.Nstages = DS.Stages.GetUpperBound(0)
             i = DS.Nstages

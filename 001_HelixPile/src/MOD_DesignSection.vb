@@ -375,7 +375,7 @@ Partial Module MOD_DesignSection
     Sub ResetCalculated(ByRef MyST As MOD_StageClass.Stage(), MyN As Integer, ResetAll As Boolean)
         Dim ii As Integer
         If ResetAll = True Then
-            ModMain.IsCalculated = False
+            IsCalculated = False
             For ii = 0 To MyST.GetUpperBound(0)
                 MyST(ii).IsCalculated = False
                 MyST(ii).SpringIsCalculated = False

@@ -90,7 +90,7 @@ err_:
             Dim myNode As System.Xml.XmlNode
             Dim MyStr As String
             OpenFromXML = False
-            ModMain.IsCalculated = False
+            IsCalculated = False
             MyStr = "/HelicalSection"
             nodelist = MOD_DesignSection.ReturnXmlNodeList(WorkingDir, MyStr)
             '---start a check to see if numeric nodes match

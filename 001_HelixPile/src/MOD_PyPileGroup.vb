@@ -170,8 +170,8 @@ Module MOD_PyPileGroup
                 AnalysisFileIO.recordPushoverANalysisPilegroup(nodepy.id, latoptions.PushoverDOF + 1, latoptionsLPILE.DX.GetUpperBound(0) + 1, latoptions.PushoverDOF, latoptionsLPILE.UseCustomTolerance, latoptionsLPILE.CustomTolerancePercent)
                 meshresults.pushoverDOF = latoptions.PushoverDOF
             ElseIf latoptions.AnalysisType = eST.LOADDYNA Then
-                For i = 0 To DynamicExcitation.TimeHistoryMultipliers.Count - 1
-                    DynamicExcitation.TimeHistoryMultipliers(i).record(i + 1, tclSaveDir)
+                For i = 0 To TimeHistoryMultiplierStore.TimeHistoryMultipliers.Count - 1
+                    TimeHistoryMultiplierStore.TimeHistoryMultipliers(i).record(i + 1, tclSaveDir)
                 Next
                 Dim dynid As Integer = 2
                 slab.LoadTCLdyn(dynid)

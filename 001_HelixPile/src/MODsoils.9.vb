@@ -8,12 +8,12 @@ Partial Module MODsoils
         x.WriteStartElement(GENNAME)
         x.WriteAttributeString("ID", GENNAME)
         Dim I As Integer
-        Dim m As Integer = DynamicExcitation.TimeHistoryMultipliers.Count - 1
+        Dim m As Integer = TimeHistoryMultiplierStore.TimeHistoryMultipliers.Count - 1
         ' Number is the upper index (Count - 1), not the count; an empty list writes -1 and no
         ' children.
         x.WriteElementString("Number", m)
         For I = 0 To m
-            DynamicExcitation.TimeHistoryMultipliers(I).WriteToXML(x, I)
+            TimeHistoryMultiplierStore.TimeHistoryMultipliers(I).WriteToXML(x, I)
         Next
         x.WriteEndElement()
     End Sub
@@ -22,14 +22,14 @@ Partial Module MODsoils
         ' Existing multipliers are dropped first. Each TimeHistory child adds one entry in
         ' document order, and the Number element is not consulted, so the list length equals the
         ' count of TimeHistory elements.
-        DynamicExcitation.TimeHistoryMultipliers.Clear()
+        TimeHistoryMultiplierStore.TimeHistoryMultipliers.Clear()
         For Each x As XmlNode In xL.ChildNodes
             Select Case x.LocalName
                 Case "TimeHistory"
-                    DynamicExcitation.TimeHistoryMultipliers.Add(New timeHistoryMultiplier)
+                    TimeHistoryMultiplierStore.TimeHistoryMultipliers.Add(New timeHistoryMultiplier)
                     ' Last is the entry added on the line above, so each child fills its own new
                     ' multiplier.
-                    DynamicExcitation.TimeHistoryMultipliers.Last.ReadFromXML(x)
+                    TimeHistoryMultiplierStore.TimeHistoryMultipliers.Last.ReadFromXML(x)
             End Select
         Next
     End Sub

@@ -90,7 +90,6 @@ Partial Module ModMain
     Public Show_AnalysisSummary As Boolean = True
 
     Public CalculationPhase As Integer = -1
-    Public IsCalculated As Boolean
     Public HelicalAnchors() As Helical_Anchor
     Public PushSelect As Boolean
     Public PushDraw As Boolean

@@ -333,8 +333,8 @@ Partial Module MOD_PyPile
                 Print(1, "close $stressPY" & vbNewLine)
                 'record pattern and time history
                 Dim patternCount As Integer = 2
-                For i = 0 To DynamicExcitation.TimeHistoryMultipliers.Count - 1
-                    DynamicExcitation.TimeHistoryMultipliers(i).record(i + 1, tclsavedir)
+                For i = 0 To TimeHistoryMultiplierStore.TimeHistoryMultipliers.Count - 1
+                    TimeHistoryMultiplierStore.TimeHistoryMultipliers(i).record(i + 1, tclsavedir)
                 Next
                 'Record lateral dynamic patterns
                 For i = 0 To PointDynamicLoads.Count - 1

@@ -7,6 +7,9 @@ Partial Module ReportModule
     Public SecondaryConfigNode As Xml.XmlNode = Nothing
     Public FirstStartupFlag As Boolean = True
     Public IncludeDetailBands As Boolean = True
+    ''' <summary>
+    ''' Built once at module load by reading the image from a new FRM_Reports instance.
+    ''' </summary>
     Public LogoImage As Drawing.Bitmap = New Drawing.Bitmap(New HelixPile.FRM_Reports().imgReportLogo.Image)
     Private _startupFlag As Boolean = False
 

@@ -15,10 +15,6 @@ Partial Module Reports
     Public sectionsStrings As Xml.XmlNode = Nothing
     Public useInfoRectInSketches As Boolean = True
     Public useInfoRectInGraphs As Boolean = True
-    ''' <summary>
-    ''' Built once at module load by reading the image from a new FRM_Reports instance.
-    ''' </summary>
-    Public logoImage As New Bitmap(New FRM_Reports().imgReportLogo.Image)
 
 
     Public Function lstr(ByRef id As String) As String

@@ -59,7 +59,7 @@ Module GasketModule
 
         Public Shared Function GetFromXMLfile(ByRef FilePath As String) As TunnelGasket
 
-            UnitConversions.IsCalculated = False
+            IsCalculated = False
             Dim XMLn As String = FilePath.Substring(0, FilePath.Length - BinaryResources.GetInt(16))
             Dim NL As Xml.XmlNodeList = XmlStore.ReturnXmlNodeList(FilePath, "TunnelGaskets")
             Dim TG As TunnelGasket = Nothing

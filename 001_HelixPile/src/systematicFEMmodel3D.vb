@@ -1005,8 +1005,8 @@ Public Class systematicFEMmodel3D
     End Sub
 
     Public Sub recordTimehistoriesOPENSEES(ByRef tclsavedir As String)
-        For i = 0 To DynamicExcitation.TimeHistoryMultipliers.Count - 1
-            DynamicExcitation.TimeHistoryMultipliers(i).recordOpensees(i + 1, tclsavedir)
+        For i = 0 To TimeHistoryMultiplierStore.TimeHistoryMultipliers.Count - 1
+            TimeHistoryMultiplierStore.TimeHistoryMultipliers(i).recordOpensees(i + 1, tclsavedir)
         Next
     End Sub
     Public Sub recordMaterialsOPENSEES()
