@@ -2,23 +2,23 @@ Module PolygonUtils
     Public Function calcCroppedPolygon(ByRef lista_x As Double(), ByRef lista_y As Double(), ByVal xvalue1 As Double, ByVal yvalue1 As Double, ByVal xvalue2 As Double, ByVal yvalue2 As Double) _
                     As List(Of Double())
 
-        Dim sp As New SolleNia.ObbeNia.sPolylineType
+        Dim sp As New ObbeNia.sPolylineType
 
         For i As Integer = 0 To Math.Min(lista_x.Length - 1, lista_y.Length - 1)
-            sp.addVertex(New SolleNia.ObbeNia.sVertexType(lista_x(i), lista_y(i), 0))
+            sp.addVertex(New ObbeNia.sVertexType(lista_x(i), lista_y(i), 0))
         Next
 
         sp.closed = True
 
-        Dim sl As New SolleNia.ObbeNia.slineType
-        sl.setFromPoints(New SolleNia.ObbeNia.sVertexType(xvalue1, yvalue1, 0), New SolleNia.ObbeNia.sVertexType(xvalue2, yvalue2, 0))
+        Dim sl As New ObbeNia.slineType
+        sl.setFromPoints(New ObbeNia.sVertexType(xvalue1, yvalue1, 0), New ObbeNia.sVertexType(xvalue2, yvalue2, 0))
 
-        Dim slist As New List(Of SolleNia.ObbeNia.sPolylineType)
+        Dim slist As New List(Of ObbeNia.sPolylineType)
         slist = sp.splitByLine(sl)
 
-        For Each j As SolleNia.ObbeNia.sPolylineType In slist
+        For Each j As ObbeNia.sPolylineType In slist
             'è il vertice medio della polilinea
-            Dim tmp As SolleNia.ObbeNia.sVertexType = j.calcVertexAverage
+            Dim tmp As ObbeNia.sVertexType = j.calcVertexAverage
             Dim indexOfsplittedPolyLine As Integer = WhichSide(tmp.X, tmp.Y, xvalue1, yvalue1, xvalue2, yvalue2)
             'la richiesta è che la prima parte a sinistra della retta sia restituita
             If indexOfsplittedPolyLine = -1 Then
@@ -41,15 +41,15 @@ Module PolygonUtils
     Public Function checkPointInPolygon(ByRef listx_double_array As Double(), ByRef listy_double_array As Double(), ByVal xpoint As Double, ByVal ypoint As Double) As Boolean
 
 
-        Dim sp As New SolleNia.ObbeNia.sPolylineType
+        Dim sp As New ObbeNia.sPolylineType
 
         For i As Integer = 0 To Math.Min(listx_double_array.Length - 1, listy_double_array.Length - 1)
-            sp.addVertex(New SolleNia.ObbeNia.sVertexType(listx_double_array(i), listy_double_array(i), 0))
+            sp.addVertex(New ObbeNia.sVertexType(listx_double_array(i), listy_double_array(i), 0))
         Next
 
         sp.closed = True
 
-        Dim checkVertice As New SolleNia.ObbeNia.sVertexType(xpoint, ypoint, 0)
+        Dim checkVertice As New ObbeNia.sVertexType(xpoint, ypoint, 0)
         Return sp.containsVertex(checkVertice)
 
     End Function

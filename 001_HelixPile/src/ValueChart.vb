@@ -1,4 +1,4 @@
-Imports SolleNia.ObbeNia
+Imports HelixPile.ObbeNia
 
 ''' <summary>
 ''' Represents a vertical plan of an infinitesimal strip; used for generating a diagram of profile data (e.g. DoS along pile length).

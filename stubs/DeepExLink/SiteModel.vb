@@ -1,7 +1,7 @@
 ' Part of the stand-in for the companion link library (DeepExLink): see Geometry.vb.
 ' This file: the project, its type database and site models with their stages, supports, wales,
-' footings, buildings, surfaces, borings, tunnels and result graphs. Data from the program's other
-' libraries (terrain meshes, topographic points, tunnel sections) is held as given (Object).
+' footings, buildings, surfaces, borings, tunnels and result graphs. Terrain meshes and topographic
+' points are the terrain-model library's own types (ObbeNiaMark2), so they are written with the project.
 
 Namespace Global.DeepExLink
 
@@ -227,8 +227,8 @@ Namespace Global.DeepExLink
             BearingPlatesList.Add(plate)
         End Sub
 
-        ''' <summary>Keeps a collection of topographic points as given; the last one added is the active one.</summary>
-        Public Sub AddTopoPointCollection(ByVal points As Object)
+        ''' <summary>Keeps a collection of topographic points; the last one added is the active one.</summary>
+        Public Sub AddTopoPointCollection(ByVal points As List(Of ObbeNiaMark2.Entities.sTopoPoint))
             PointCollections.Add(New PointCollectionDx With {.Points = points})
         End Sub
 
@@ -357,10 +357,10 @@ Namespace Global.DeepExLink
         End Sub
     End Class
 
-    ''' <summary>A collection of topographic points, kept as given.</summary>
+    ''' <summary>A collection of topographic points.</summary>
     <Serializable>
     Public Class PointCollectionDx
-        Public Property Points As Object
+        Public Property Points As New List(Of ObbeNiaMark2.Entities.sTopoPoint)
     End Class
 
     <Serializable>
@@ -382,7 +382,7 @@ Namespace Global.DeepExLink
     Public Class SurfaceDx
         Inherits DeepExEntity
         Public Property SurfaceCategory As Integer
-        Public Property Terrain As Object
+        Public Property Terrain As ObbeNiaMark2.Dtm.sDtmLite
     End Class
 
     <Serializable>
@@ -522,7 +522,7 @@ Namespace Global.DeepExLink
     Public Class FootingsDx
         Inherits StagedEntityDx
         Public Property FootingSlab As New SlabTypeDx()
-        Public Property Columns As New List(Of Object)
+        Public Property Columns As New List(Of WallItemDx)
         Public Property AxialLoad As New List(Of Double)
     End Class
 
@@ -585,7 +585,14 @@ Namespace Global.DeepExLink
     <Serializable>
     Public Class TunnelNodeDx
         Public Property Position As New Vertex()
-        Public Property extractedSectionList As New List(Of Object)
+        Public Property extractedSectionList As New List(Of TunnelExtractedSection)
+    End Class
+
+    ''' <summary>A tunnel section cut at a node: its outline and the openings in it.</summary>
+    <Serializable>
+    Public Class TunnelExtractedSection
+        Public Property OuterPerimeter As New Polyline3D()
+        Public Property InnerPerimeters As New List(Of Polyline3D)
     End Class
 
     <Serializable>
