@@ -100,7 +100,7 @@ Public Class FEMssi3D
         FileClose(1)
     End Sub
     Function GraphicsComponent()
-        Dim Graphicss As New DeepEx.OpenGL.GraphicsObjectIntLORNETIA
+        Dim Graphicss As New GraphicsObjectIntLORNETIA
         Dim maxid As Integer
         Dim newpoints(Nodes(Nodes.Count - 1).id) As Integer
         For i = 0 To Nodes3dof.Count - 1
