@@ -1,9 +1,10 @@
 ' Stand-in for the program family's companion library DeepEx (not the real library: no folder here
 ' holds it). Written from HelixPile's callers with only the members they name: the phrase catalogue
-' (Language), the shared font name (g), the composite section kinds, the helical catalogue texts and
-' the global constants.
+' (Language), the table glossary (g: font name, labels), the composite section kinds, the helical
+' catalogue texts and the global constants.
 ' Language is a plain catalogue of the phrases the program names: a phrase's Index is its place in
-' the catalogue and Translate gives back the phrase's own name (no translations are held).
+' the catalogue and Translate gives back the phrase's own name (no translations are held); the
+' labels of g are likewise their own names.
 ' HCCatalog.txt reads its texts by number: that is the hidden-strings role, so it hands each number
 ' to the hidden-strings stand-in (TextDecoder) and returns its token; no text is held here.
 
@@ -52,10 +53,41 @@ Namespace Global.DeepEx
         End Function
     End Class
 
-    ''' <summary>Shared drawing settings.</summary>
+    ''' <summary>
+    ''' The glossary of the program's tables: their font, and the labels and unit names of the slope
+    ''' slice table. No texts are held, so each label is its own name.
+    ''' </summary>
     Public Class g
         ''' <summary>The font family of the program's tables.</summary>
         Public Const Cambria As String = "Cambria"
+        Public Const Slice_No As String = "Slice_No"
+        Public Const stDistance As String = "stDistance"
+        Public Const stDistance0 As String = "stDistance0"
+        Public Const Y As String = "Y"
+        Public Const Sj_ALPHA As String = "Sj_ALPHA"
+        Public Const b As String = "b"
+        Public Const Weight As String = "Weight"
+        Public Const ru As String = "ru"
+        Public Const PORE As String = "PORE"
+        Public Const EFN As String = "EFN"
+        Public Const ET As String = "ET"
+        Public Const NFN As String = "NFN"
+        Public Const BFL As String = "BFL"
+        Public Const BFR As String = "BFR"
+        Public Const TLF As String = "TLF"
+        Public Const PTL As String = "PTL"
+        Public Const PTR As String = "PTR"
+        Public Const Width As String = "Width"
+        Public Const X0 As String = "X0"
+        Public Const ftdi As String = "ftdi"
+        Public Const psf As String = "psf"
+        Public Const psfdi As String = "psfdi"
+        Public Const kpa As String = "kpa"
+        Public Const kpadi As String = "kpadi"
+        Public Const knm As String = "knm"
+        Public Const knmdi As String = "knmdi"
+        Public Const mdi As String = "mdi"
+        Public Const mdash As String = "mdash"
     End Class
 
     ''' <summary>
