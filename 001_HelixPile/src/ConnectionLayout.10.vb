@@ -85,7 +85,7 @@ Partial Friend Module ConnectionLayout
             Dim rgn As New System.Drawing.Region(connection.Catalog.Path)
             connection.Catalog.ClipRegion = rgn
         End Sub
-        Public Shared Sub DrawStiffenerPlan(ByRef plate As Global.SteelConnection.StiffenerPlate, ByRef fill As Boolean, ByRef gr As System.Drawing.Graphics,
+        Public Shared Sub DrawStiffenerPlan(ByRef plate As Global.HelixPile.SteelConnection.StiffenerPlate, ByRef fill As Boolean, ByRef gr As System.Drawing.Graphics,
                                         ByRef settings As GraphDrawing2.GraphSettings, ByRef x0 As Integer, ByRef y0 As Integer,
                                         ByRef path As System.Drawing.Drawing2D.GraphicsPath, ByRef clr As System.Drawing.Color)
 
@@ -286,7 +286,7 @@ Partial Friend Module ConnectionLayout
             Next
 
         End Sub
-        Public Shared Sub DrawWeld(ByRef wld As Global.SteelConnection.Weld, ByRef fill As Boolean, ByRef gr As System.Drawing.Graphics,
+        Public Shared Sub DrawWeld(ByRef wld As Global.HelixPile.SteelConnection.Weld, ByRef fill As Boolean, ByRef gr As System.Drawing.Graphics,
                                         ByRef settings As GraphDrawing2.GraphSettings, ByRef x0 As Integer, ByRef y0 As Integer,
                                         ByRef path As System.Drawing.Drawing2D.GraphicsPath, ByVal clr As System.Drawing.Color)
 
@@ -435,7 +435,7 @@ Partial Friend Module ConnectionLayout
         End Sub
 
         Public Shared Function SetFromWeldAndPath(ByRef offsetX As Double, ByRef offsetY As Double,
-                                                  ByRef weld As Global.SteelConnection.Weld, ByRef info As ProjectInfoHelper.ProjectInfo2,
+                                                  ByRef weld As Global.HelixPile.SteelConnection.Weld, ByRef info As ProjectInfoHelper.ProjectInfo2,
                                                   ByVal clampY As Boolean, ByVal maxY As Double, ByVal minY As Double,
                                                   ByVal bothSides As Boolean) As Dimension2
             Dim dimn As New Dimension2

@@ -34,11 +34,11 @@ Partial Module ConnectionLayout
         Public Label As String = ""
 
         Public BasePlateWeld As Double = BinaryResources.GetDouble(491)
-        Public BasePlateWelds As New List(Of Global.SteelConnection.Weld)
+        Public BasePlateWelds As New List(Of Global.HelixPile.SteelConnection.Weld)
 
         Public StrutWeld As Double
-        Public StrutWelds As New List(Of Global.SteelConnection.Weld)
-        Public Stiffeners As New List(Of Global.SteelConnection.StiffenerPlate)
+        Public StrutWelds As New List(Of Global.HelixPile.SteelConnection.Weld)
+        Public Stiffeners As New List(Of Global.HelixPile.SteelConnection.StiffenerPlate)
 
         Public Catalog As New PathDetection.PathShape
 
@@ -53,7 +53,7 @@ Partial Module ConnectionLayout
         Public Stub_L As Double
         Public Stub_C As Double
         Public ConnectorWeld As Double = BinaryResources.GetDouble(491)
-        Public ConnectorWelds As New List(Of Global.SteelConnection.Weld)
+        Public ConnectorWelds As New List(Of Global.HelixPile.SteelConnection.Weld)
 
         'the results for each side of the section
         Public RES As New List(Of SteelConnectionModule.SteelConnectionDeepResults)
@@ -191,7 +191,7 @@ Partial Module ConnectionLayout
 
         End Sub
 
-        Public Function ReturnMatchingWeld(ByRef Side As Integer) As Global.SteelConnection.Weld
+        Public Function ReturnMatchingWeld(ByRef Side As Integer) As Global.HelixPile.SteelConnection.Weld
             'Returns the strut weld on the given side, if the connection includes one
             For Each w In StrutWelds
                 If w.SideIndex = Side Then
@@ -210,7 +210,7 @@ Partial Module ConnectionLayout
             If ReturnMatchingBasePlateWeld(Side) IsNot Nothing Then Return True Else Return False
         End Function
 
-        Public Function ReturnMatchingBasePlateWeld(ByRef Side As Integer) As Global.SteelConnection.Weld
+        Public Function ReturnMatchingBasePlateWeld(ByRef Side As Integer) As Global.HelixPile.SteelConnection.Weld
             'Returns the base plate weld on the given side, if the connection includes one
             For Each w In BasePlateWelds
                 If w.SideIndex = Side Then

@@ -880,7 +880,7 @@ Public Class FEfoundationslab3D
     ''' centre colour from their average. Values are looked up by node id minus the first slab
     ''' node id, which relies on consecutive ids.
     ''' </summary>
-    Friend Sub Plot(ByRef Myxo As Double, ByRef Myyo As Double, ByRef MyG As GraphSetting, ByRef Sclp As Double, ByRef g As Graphics, ByRef slabfemresults As Integer)
+    Friend Sub Plot(ByRef Myxo As Double, ByRef Myyo As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Sclp As Double, ByRef g As Graphics, ByRef slabfemresults As Integer)
 
 
         For i = 0 To slabElements.Count - 1
@@ -997,7 +997,7 @@ Public Class FEfoundationslab3D
             End Try
         Next
     End Sub
-    Friend Sub PlotOriginal(ByRef Myxo As Double, ByRef Myyo As Double, ByRef MyG As GraphSetting, ByRef Sclp As Double, ByRef g As Graphics)
+    Friend Sub PlotOriginal(ByRef Myxo As Double, ByRef Myyo As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Sclp As Double, ByRef g As Graphics)
 
         For i = 0 To slabElements.Count - 1
             Dim ptpoly(2) As Point
@@ -1017,7 +1017,7 @@ Public Class FEfoundationslab3D
     ''' Only the in-plane displacements Dx and Dy shift the outline; Dz does not appear in this
     ''' plan view.
     ''' </summary>
-    Friend Sub PlotDeformedMesh(ByRef Myxo As Double, ByRef Myyo As Double, ByRef MyG As GraphSetting, ByRef Sclp As Double, ByRef g As Graphics, ByRef scale As Double)
+    Friend Sub PlotDeformedMesh(ByRef Myxo As Double, ByRef Myyo As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Sclp As Double, ByRef g As Graphics, ByRef scale As Double)
         For i = 0 To slabElements.Count - 1
             Dim ptpoly(2) As Point
             ptpoly(0).X = Myxo + (slabElements(i).N1.x + scale * PileCapResults.Dx(slabElements(i).N1.id - slabnodes(0).id) - MyG.Xmin) * Sclp

@@ -24,7 +24,7 @@ Public Class FRM_CustomPressures
         FormLocalizer.AddControlFormToXml(Me, xDoc, node)
     End Sub
     Private m_sngResult As Integer
-    Friend Sub New(ByRef Data As AppState.PressureProfile)
+    Friend Sub New(ByRef Data As UnitConversions.PressureProfile)
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
         InitFormLocale()
@@ -51,7 +51,7 @@ Public Class FRM_CustomPressures
     '*******************************************************************************
     '******************** METHODS ArrayData ****************************************
     'SUBROUTINE INITIALIZE ARRAY DATA TABLE
-    Private Sub InitializeSLDATA(ByRef Data As AppState.PressureProfile)
+    Private Sub InitializeSLDATA(ByRef Data As UnitConversions.PressureProfile)
         Me.SLTable.BeginLoadData()
         Dim cnt As Integer
         Dim column, column1 As DataColumn
@@ -117,7 +117,7 @@ Public Class FRM_CustomPressures
         End If
     End Sub
     '----------------------------------------------------------------------------------------------
-    Private Sub GetCalcData(ByRef cData As AppState.PressureProfile, ByRef SLgrid As System.Windows.Forms.DataGridView)
+    Private Sub GetCalcData(ByRef cData As UnitConversions.PressureProfile, ByRef SLgrid As System.Windows.Forms.DataGridView)
         Dim a_SL As Double
         Dim b_SL As Double
         Dim cnt As Integer

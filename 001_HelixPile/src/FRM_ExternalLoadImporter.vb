@@ -39,7 +39,7 @@ Public Class FRM_ExternalLoadImporter
 
     End Sub
 
-    Private Sub InitDGV(ByRef CS As ProjectInfoHelper.ProjectInfo2, ByRef fnd As ModelInfo.ProjectModel)
+    Private Sub InitDGV(ByRef CS As ProjectInfoHelper.ProjectInfo2, ByRef fnd As CountryLookup.ProjectModel)
 
         FxColumn.HeaderText = FxColumn.HeaderText + " [" + CS.Material + "]"
         FyColumn.HeaderText = FyColumn.HeaderText + " [" + CS.Material + "]"

@@ -24,7 +24,7 @@ Public Class FRM_MapLocateNew
     Dim passActsAsSet As Boolean
 
     Public ExcavationPins As String = "" 'format of this string is different than a pin String, it is needed to paste it to URL directly
-    Public ExcavationMarkers As New List(Of MapExcavationPoints)
+    Public ExcavationMarkers As New List(Of SoilParametersGeneration.MapExcavationPoints)
 
     Public Sub New(ByRef xDoc As System.Xml.XmlDocument, ByRef node As System.Xml.XmlElement)
         MyBase.New()
@@ -89,7 +89,7 @@ Public Class FRM_MapLocateNew
     End Sub
 
     Public Sub New(ByVal OptWriteDefaultStart As Boolean,
-                   ByVal mapexcavationpoints As List(Of MapExcavationPoints))
+                   ByVal mapexcavationpoints As List(Of SoilParametersGeneration.MapExcavationPoints))
         MyBase.New()
         'save to object
         Me.ExcavationMarkers = mapexcavationpoints
@@ -467,7 +467,7 @@ Public Class FRM_MapLocateNew
             PixelLongitudeLabel.Text = "Longitude: " & Math.Round(earthCoord.X, 18)
         End If
     End Sub
-    Private Sub InitGMAP(ByRef points As List(Of MapExcavationPoints))
+    Private Sub InitGMAP(ByRef points As List(Of SoilParametersGeneration.MapExcavationPoints))
         GoogleMapControl.DragButton = Windows.Forms.MouseButtons.Right
         GoogleMapControl.MapProvider = GMap.NET.MapProviders.GMapProviders.GoogleMap
         If MapProviderComboBox.SelectedIndex > 0 Then GoogleMapControl.MapProvider = GMap.NET.MapProviders.GMapProviders.TryGetProvider(MapProviderComboBox.Text)

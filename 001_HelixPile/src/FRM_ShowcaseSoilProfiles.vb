@@ -5,7 +5,7 @@ Imports SoilParametersGeneration
 Public Class FRM_ShowcaseSoilProfiles
     Private ProjectInput As SoilParametersGeneration.ProjectInputForGpt = New ProjectInputForGpt
     Private UnitConvertor As UnitConversions.UnitConversion = Nothing
-    Friend Sub New(ByRef soilInput As ProjectInputForGpt)
+    Friend Sub New(ByRef soilInput As SoilParametersGeneration.ProjectInputForGpt)
         ProjectInput = soilInput
 
         ' This call is required by the designer.

@@ -3,9 +3,9 @@ Imports SoilParametersGeneration
 Public Class FRM_SoilProfilesCheck
 
 
-    Public Shared SoilProfilesReturn As New List(Of ProjectInputForGpt)
+    Public Shared SoilProfilesReturn As New List(Of SoilParametersGeneration.ProjectInputForGpt)
     Public GetVals As Boolean = False
-    Friend Sub New(ByRef ProjectDoc As List(Of ProjectInputForGpt))
+    Friend Sub New(ByRef ProjectDoc As List(Of SoilParametersGeneration.ProjectInputForGpt))
         SoilProfilesReturn.Clear()
         'This is necessary
         InitializeComponent()
@@ -17,7 +17,7 @@ Public Class FRM_SoilProfilesCheck
         End If
     End Sub
     Private MaxToShow As Object = 21
-    Private Sub createGrid(ByRef projects As List(Of ProjectInputForGpt))
+    Private Sub createGrid(ByRef projects As List(Of SoilParametersGeneration.ProjectInputForGpt))
 
         SoilGrid.Rows.Clear()
         SoilGrid.Columns.Clear()
@@ -36,7 +36,7 @@ Public Class FRM_SoilProfilesCheck
         Next
 
     End Sub
-    Private Function GenerateSoilRow(ByVal InputProj As ProjectInputForGpt, Optional ByVal FirstColValue As Boolean = True) As DataGridViewRow
+    Private Function GenerateSoilRow(ByVal InputProj As SoilParametersGeneration.ProjectInputForGpt, Optional ByVal FirstColValue As Boolean = True) As DataGridViewRow
         Dim NewSoilPro As New DataGridViewRow
 
         NewSoilPro.CreateCells(SoilGrid)
@@ -86,7 +86,7 @@ Public Class FRM_SoilProfilesCheck
     End Sub
 
 
-    Private Sub getSoilProfiles(ByRef projects As List(Of ProjectInputForGpt))
+    Private Sub getSoilProfiles(ByRef projects As List(Of SoilParametersGeneration.ProjectInputForGpt))
         SoilProfilesReturn.Clear()
         Dim ProIndex As Integer = 0
 
@@ -155,7 +155,7 @@ Public Class FRM_SoilProfilesCheck
 
     End Sub
 
-    Private Function CheckSI(ByRef thisSoil As ProjectInputForGpt) As Boolean
+    Private Function CheckSI(ByRef thisSoil As SoilParametersGeneration.ProjectInputForGpt) As Boolean
 
         Dim SiFlag As Boolean = 1
         For Each Strat In thisSoil.Soils
@@ -164,7 +164,7 @@ Public Class FRM_SoilProfilesCheck
 
         Return SiFlag
     End Function
-    Private Sub ChangeToSI(ByRef thisSoil As ProjectInputForGpt)
+    Private Sub ChangeToSI(ByRef thisSoil As SoilParametersGeneration.ProjectInputForGpt)
         Dim UnitsConvertor As UnitConversions.UnitConversion
 
         UnitsConvertor = UnitConversions.DetermineUnitConvertor(1, 2)

@@ -13,7 +13,7 @@ Partial Module MOD_Footings
         Public P() As Double
         Public THETA As Double
 
-        Public Function GenerateSlabStripSummaryTable(ByRef MyI As ProjectInformation) As String(,)
+        Public Function GenerateSlabStripSummaryTable(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
             Dim rtn(,) As String
             Dim N2 As Integer
             N2 = SlabStrips.Count - 1
@@ -187,7 +187,7 @@ Partial Module MOD_Footings
         ''' within reach of the footing side nearest the wall line get an increment; farther
         ''' stations return with nothing added.
         ''' </summary>
-        Public Sub CIRIA_METHOD(ByRef MyW As WallResults, ByRef MyN1 As Integer, ByRef ST As Stage, ByRef DS As DesignSection, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef tempUserCode As General_SoilCode, ByRef P3 As Project3D_Deep)
+        Public Sub CIRIA_METHOD(ByRef MyW As WallResults, ByRef MyN1 As Integer, ByRef ST As Stage, ByRef DS As DesignSection, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As Project3D_Deep)
             ' Stages past the last entry of P reuse the last load.
             Dim MyN As Integer = Math.Min(MyN1, P.GetUpperBound(0))
             Dim x6 As Integer = -1
@@ -494,10 +494,10 @@ Partial Module MOD_Footings
             Me.DET.SetFromConcreteSection(Sect1, 0, True, ISCOMPOSITE, False, 0, False, 0, Concrete, RebarSteel, Project3D.GeneralInfo)
         End Sub
 
-        Public Sub Draw(ByRef g As Drawing.Graphics, ByRef MyG As GraphSetting, MyN As Integer, Xo As Double, Yo As Double, ByRef MyI As ProjectInformation, Optional ByVal FootingTHETA As Double = 0.0)
+        Public Sub Draw(ByRef g As Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, MyN As Integer, Xo As Double, Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByVal FootingTHETA As Double = 0.0)
             Draw(g, MyG, MyN, Xo, Yo, MyI, MyPile.MyPile.X, MyPile.MyPile.Y, FootingTHETA)
         End Sub
-        Public Sub Draw(ByRef g As Drawing.Graphics, ByRef MyG As GraphSetting, MyN As Integer, Xo As Double, Yo As Double, ByRef MyI As ProjectInformation, ByRef MyPileX As Double, ByRef MyPileY As Double, Optional ByVal FootingTHETA As Double = 0.0)
+        Public Sub Draw(ByRef g As Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, MyN As Integer, Xo As Double, Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPileX As Double, ByRef MyPileY As Double, Optional ByVal FootingTHETA As Double = 0.0)
             'draw at current dir.....can form the basis of the general group drawer
             With MyI
                 .Left = MyG.Xmin

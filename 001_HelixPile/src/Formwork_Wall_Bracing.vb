@@ -159,7 +159,7 @@ Partial Public Class ConnectionRegenerator
 
 
     End Sub
-    Public Shared Sub AdjustWeldLength(ByRef SP As StrutHelpers.Strut, ByRef w As Global.SteelConnection.Weld, ByRef Ang As Double, ByRef form As SteelConnection, ByRef Fence As CountryLookup.ProjectModel)
+    Public Shared Sub AdjustWeldLength(ByRef SP As StrutHelpers.Strut, ByRef w As Global.HelixPile.SteelConnection.Weld, ByRef Ang As Double, ByRef form As SteelConnection, ByRef Fence As CountryLookup.ProjectModel)
         Dim maxDepth = form.ConnectionDepthLimit(Fence.Walers, Fence.DesignLoads, Fence)
         Select Case SP.StrutSectionType
 
@@ -221,7 +221,7 @@ Partial Public Class ConnectionRegenerator
         End Select
 
     End Sub
-    Public Shared Sub AdjustWeldLength(ByRef W1 As WalerAnalysis.Waler, ByRef w As Global.SteelConnection.Weld, ByRef Ang As Double, ByRef form As SteelConnection, ByRef Fence As CountryLookup.ProjectModel)
+    Public Shared Sub AdjustWeldLength(ByRef W1 As WalerAnalysis.Waler, ByRef w As Global.HelixPile.SteelConnection.Weld, ByRef Ang As Double, ByRef form As SteelConnection, ByRef Fence As CountryLookup.ProjectModel)
         Dim maxDepth = form.ConnectionDepthLimit(Fence.Walers, Fence.DesignLoads, Fence)
         Select Case W1.WalerSectionType
             Case 0

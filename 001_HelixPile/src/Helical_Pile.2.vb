@@ -55,7 +55,7 @@ Partial Module MOD_Helical
         ''' give rows 0..6, with data in rows 2..6. Helical piles use 14 columns, others 16. Header
         ''' and data blocks must keep the same column order.
         ''' </summary>
-        Public Sub GenerateStressPointTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInformation)
+        Public Sub GenerateStressPointTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             S = Nothing
             Dim j As Integer
             Dim nSP As Integer
@@ -191,7 +191,7 @@ Partial Module MOD_Helical
         ''' and kReese, clay gives e50, weak rock gives Krm, RQD and Qu. The other groups are
         ''' written as a blank.
         ''' </summary>
-        Public Sub GenerateStressPointTableLateral(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInformation)
+        Public Sub GenerateStressPointTableLateral(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             S = Nothing
             Dim j As Integer
             Dim nSP As Integer
@@ -294,7 +294,7 @@ Partial Module MOD_Helical
         ''' <summary>
         ''' Eleven columns. Each data row reads PYpileRES at the same index as the stress point.
         ''' </summary>
-        Public Sub GenerateLateralAnalysisPointResultsTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInformation, ByRef MyN As Integer)
+        Public Sub GenerateLateralAnalysisPointResultsTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyN As Integer)
             S = Nothing
             Dim j As Integer
             Dim nSP As Integer
@@ -547,7 +547,7 @@ Whoa:
         ''' result is scaled by ConvDX. Stone column D is returned without ConvDX. An unlisted
         ''' GeneralType returns 0, and iSec is read only for types 0 and 2.
         ''' </summary>
-        Public Function GetDiameterBasic(ByRef iSec As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function GetDiameterBasic(ByRef iSec As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim D As Double
             Select Case Me.GeneralType
                 Case Is = 1
@@ -569,7 +569,7 @@ Whoa:
         ''' Same as GetDiameterBasic, but widened to the largest helix plate Dh before conversion.
         ''' For example, a 0.09 pipe with plates 0.25 and 0.30 gives 0.30 × ConvDX.
         ''' </summary>
-        Public Function GetBearingDiameterBasic(ByRef iSec As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function GetBearingDiameterBasic(ByRef iSec As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim D As Double
             Select Case Me.GeneralType
                 Case Is = 1

@@ -17,7 +17,7 @@ Module MOD_CPT_DUCTILE_IRON_PILES
         ''' Side friction entry point. The table factors are read at a percent, and the result is
         ''' then worked out from qc (and overburden for cohesive soil).
         ''' </summary>
-        Public Function Returnfs(ByRef SOIL_TYPE As Integer, ByRef qC As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef PercentP As Double, ByRef Depth As Double, ByRef svo As Double) As Double
+        Public Function Returnfs(ByRef SOIL_TYPE As Integer, ByRef qC As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PercentP As Double, ByRef Depth As Double, ByRef svo As Double) As Double
 
             If SOIL_TYPE = 1 Then
                 'COHESIVE Conditions
@@ -53,7 +53,7 @@ Module MOD_CPT_DUCTILE_IRON_PILES
 
         End Function
 
-        Public Function ReturnQsiCohesive(ByRef svo As Double, ByRef qC As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef cFactor As Double) As Double
+        Public Function ReturnQsiCohesive(ByRef svo As Double, ByRef qC As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef cFactor As Double) As Double
 
             'PER TRM Manual, eq 4.6.14.4
 
@@ -144,7 +144,7 @@ Module MOD_CPT_DUCTILE_IRON_PILES
 
         End Function
 
-        Public Function ReturnQsiNonCohesive(ByRef qC As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef cFactor As Double) As Double
+        Public Function ReturnQsiNonCohesive(ByRef qC As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef cFactor As Double) As Double
             'FHWA-HIF-09-022, pg 207 describes how to do this
 
             ', Qsi = CF * sqrt$(Qci), where qsi <= 160 kpa  and qci --> note qci > 25000 us 25000
@@ -192,7 +192,7 @@ Module MOD_CPT_DUCTILE_IRON_PILES
         ''' base resistance table factors.
         ''' </summary>
         Public Function Return_Qult(ByRef SOIL_TYPE As Integer, ByRef qC As Double,
-                         ByRef MyI As MODprojectInfo.ProjectInformation, ByRef PercentP As Double, ByRef Depth As Double,
+                         ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PercentP As Double, ByRef Depth As Double,
                          ByRef svo As Double) As Double
 
 
@@ -234,7 +234,7 @@ Module MOD_CPT_DUCTILE_IRON_PILES
         ''' term and unit handling apply.
         ''' </summary>
         Public Function ReturnQbCohesive(ByRef svo As Double, ByRef qC As Double,
-                             ByRef MyI As MODprojectInfo.ProjectInformation, ByRef cFactor As Double) As Double
+                             ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef cFactor As Double) As Double
             'FHWA-HIF-09-022.pdf, pg 203 eq 137, this is identical in form to qsi, as given:
             'hence our procedure will be the same
             Return ReturnQsiCohesive(svo, qC, MyI, cFactor)
@@ -246,7 +246,7 @@ Module MOD_CPT_DUCTILE_IRON_PILES
         ''' handling apply.
         ''' </summary>
         Public Function ReturnQbiNonCohesive(ByRef qC As Double,
-                                            ByRef MyI As MODprojectInfo.ProjectInformation, ByRef cFactor As Double) As Double
+                                            ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef cFactor As Double) As Double
             'FHWA-HIF-09-022, pg 207 describes how to do this
 
             ', Qsi = CF * sqrt$(Qci), where qsi <= 160 kpa  and qci --> note qci > 25000 us 25000

@@ -2,7 +2,7 @@ Module MOD_CPT_EC7_Methods
 
     Public Class CPT_EC7_Method
 
-        Public Function Return_qUlt(ByRef PILEINSTALL As Integer, ByRef SOIL_TYPE As Integer, ByRef qCImean As Double, ByRef qCIImean As Double, ByRef qCIIImean As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyFRrad As Double, ByRef ratLbyD As Double, ByRef Hbase As Double, ByRef DpileTOP As Double, ByRef DpileBase As Double) As Double
+        Public Function Return_qUlt(ByRef PILEINSTALL As Integer, ByRef SOIL_TYPE As Integer, ByRef qCImean As Double, ByRef qCIImean As Double, ByRef qCIIImean As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyFRrad As Double, ByRef ratLbyD As Double, ByRef Hbase As Double, ByRef DpileTOP As Double, ByRef DpileBase As Double) As Double
 
             ' Flooring at 0.5 keeps sin/RatioLD bounded, and a zero ratio can never reach the
             ' division.
@@ -59,7 +59,7 @@ Module MOD_CPT_EC7_Methods
         ''' Side friction is alpha times qC. A soil type outside 0 to 3 leaves ALPHA_S at 0, so
         ''' friction is 0. Example: clay with qC above the limit gives 0.03 * 4000 = 120.
         ''' </summary>
-        Public Function Return_Sidefs(ByRef SOIL_TYPE As Integer, ByRef PILETYPE As Integer, ByRef qC As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function Return_Sidefs(ByRef SOIL_TYPE As Integer, ByRef PILETYPE As Integer, ByRef qC As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim ALPHA_S As Double
 
@@ -96,7 +96,7 @@ Module MOD_CPT_EC7_Methods
         ''' Only soil type 1 uses the qC threshold, and other soil types keep 0.025. The test is
         ''' strictly greater, so qC equal to the limit gets 0.02.
         ''' </summary>
-        Public Function return_factor_alphaS_ClaySilt(SOIL_TYPE As Integer, qC As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function return_factor_alphaS_ClaySilt(SOIL_TYPE As Integer, qC As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim ALPHA_S As Double = 0.025
             Dim QC_LIMIT As Double = 3000.0

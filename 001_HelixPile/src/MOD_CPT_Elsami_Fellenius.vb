@@ -10,7 +10,7 @@ Module MOD_CPT_Elsami_Fellenius
         ''' reaches 1 at 8 diameters. Example: Depth 2 and DiamL 0.5 give 2 / 4 = 0.5 of the
         ''' unreduced friction.
         ''' </summary>
-        Public Function Returnfs(ByRef fs As Double, ByRef qe As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef PercentP As Double, ByRef Depth As Double, ByRef DiamL As Double) As Double
+        Public Function Returnfs(ByRef fs As Double, ByRef qe As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PercentP As Double, ByRef Depth As Double, ByRef DiamL As Double) As Double
             'Capacity factor for deep artificial weathering zone
 
             Return Math.Min(Depth / (8 * DiamL), 1) * Returnfs(fs, qe, MyI, PercentP)
@@ -19,7 +19,7 @@ Module MOD_CPT_Elsami_Fellenius
         ''' <summary>
         ''' Shaft friction is the soil coefficient Cs times the cone resistance qe.
         ''' </summary>
-        Public Function Returnfs(ByRef fs As Double, ByRef qe As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef PercentP As Double) As Double
+        Public Function Returnfs(ByRef fs As Double, ByRef qe As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PercentP As Double) As Double
 
             Dim SoilProf As Integer = SoilProfile(fs, qe, MyI)
             Dim Cs_Val As Double = ReturnCsVal(SoilProf, PercentP)
@@ -63,7 +63,7 @@ Module MOD_CPT_Elsami_Fellenius
 
         End Function
 
-        Public Function Return_Qult(ByRef qEgeomAve As Double, ByRef PercentP As Double, ByRef DIAM As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function Return_Qult(ByRef qEgeomAve As Double, ByRef PercentP As Double, ByRef DIAM As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim ValB As Double
             Dim ValC As Double
             Dim ValA As Double
@@ -81,7 +81,7 @@ Module MOD_CPT_Elsami_Fellenius
 
         End Function
 
-        Public Function SoilProfile(fs As Double, ByRef qe As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Integer
+        Public Function SoilProfile(fs As Double, ByRef qe As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Integer
             ' Working copies keep the caller's ByRef qe unchanged.
             Dim TempFs As Double = fs
             Dim Tempqe As Double = qe

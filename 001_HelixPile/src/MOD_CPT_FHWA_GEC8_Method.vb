@@ -43,7 +43,7 @@ Module MOD_CPT_FHWA_GEC8_Method
         ''' not affect it. Example: base 40, upper 80 and PercentP 25 give 50. Values outside 0
         ''' to 100 extrapolate.
         ''' </summary>
-        Function Return_fsBase_FHWA(ByRef qC As Double, ByRef SOIL_TYPE As Integer, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef PercentP As Double) As Double
+        Function Return_fsBase_FHWA(ByRef qC As Double, ByRef SOIL_TYPE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PercentP As Double) As Double
 
             Dim fsBase As Double = CapMethodsFS(FHWA_GEC8_BaseLine).CapMethods(0).ReturnVal(qC, MyI)
             Dim fsFull As Double = CapMethodsFS(FHWA_GEC8_UpperLimit).CapMethods(0).ReturnVal(qC, MyI)
@@ -56,7 +56,7 @@ Module MOD_CPT_FHWA_GEC8_Method
         ''' other type uses the CFA baseline and upper limit. The DDpiles average curve is not
         ''' used here.
         ''' </summary>
-        Function Return_qUlt(ByRef PILEINSTALL As Integer, ByRef qC As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef PERCENTp As Double) As Double
+        Function Return_qUlt(ByRef PILEINSTALL As Integer, ByRef qC As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PERCENTp As Double) As Double
 
             Dim GROUPCURVE1 As Integer = 0 'TIP_CFA_BaseLine
             Dim GROUPCURVE2 As Integer = 1 'TIP_CFA_UpperLimit

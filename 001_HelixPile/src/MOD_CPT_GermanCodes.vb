@@ -21,7 +21,7 @@ Module MOD_CPT_GermanCodes
 		''' <param name="IsClay">true if clay; false for sand</param>
 		''' <param name="percentile">value between 0-100</param>
 		''' <returns>skin friction fs</returns>
-		Public Shared Function Return_fs(ByRef PileInstallMethod As Integer, ByRef qC As Double, ByRef IsClay As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, percentile As Double,
+		Public Shared Function Return_fs(ByRef PileInstallMethod As Integer, ByRef qC As Double, ByRef IsClay As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, percentile As Double,
 									ByRef IsPlugged As Boolean, IsInnerSkinFriction As Boolean, ByRef MySU As Double, Optional IsServiceValue As Boolean = False) As Double
 
 
@@ -56,7 +56,7 @@ Module MOD_CPT_GermanCodes
 		End Function
 
 		Public Shared Function Return_qUlt(ByRef PILEINSTALL As Integer, ByVal IsClay As Boolean, ByRef qCImean As Double, ByRef qCIImean As Double, ByRef qCIIImean As Double,
-									ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyFRrad As Double, ByRef ratLbyD As Double, ByRef Hbase As Double, ByRef DpileTOP As Double, ByRef DpileBase As Double,
+									ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyFRrad As Double, ByRef ratLbyD As Double, ByRef Hbase As Double, ByRef DpileTOP As Double, ByRef DpileBase As Double,
 									IsPlugged As Boolean, IsSoilPlugValue As Boolean, percentile As Double, ByRef fsSide As Double,
 									HasEnlargedBase As Boolean, ByRef MySU As Double, Optional isServiceValue As Boolean = False) As Double
 
@@ -101,7 +101,7 @@ Module MOD_CPT_GermanCodes
 
 #Region "German Codes"
 		Public Shared Function GetPlugPressure_Table1(ByRef qc As Double, ByRef IsServiceValue As Boolean,
-												 ByVal percentile As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+												 ByVal percentile As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 			'input qc can be any units depending on MyI
 			'output values kPa = kN/m2 (consistent with German values)
 
@@ -123,7 +123,7 @@ Module MOD_CPT_GermanCodes
 		End Function
 
 		Public Shared Function GetOuterSkinFriction_Table2(ByRef qc As Double, ByRef IsServiceValue As Boolean,
-												 ByVal percentile As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+												 ByVal percentile As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 			'input qc can be any units depending on MyI
 			'output values kPa = kN/m2 (consistent with German values)
 
@@ -142,7 +142,7 @@ Module MOD_CPT_GermanCodes
 		End Function
 
 		Public Shared Function GetBearingCapacity_Table3(ByRef qc As Double, ByRef IsServiceValue As Boolean,
-												 ByVal percentile As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+												 ByVal percentile As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 			'input qc can be any units depending on MyI
 			'output values kPa = kN/m2 (consistent with German values)
 
@@ -161,7 +161,7 @@ Module MOD_CPT_GermanCodes
 		End Function
 
 		Public Shared Function GetOuterSkinFriction_Table4(ByRef qc As Double, ByRef IsServiceValue As Boolean,
-												 ByVal percentile As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+												 ByVal percentile As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 			'input qc can be any units depending on MyI
 			'output values kPa = kN/m2 (consistent with German values)
 
@@ -180,7 +180,7 @@ Module MOD_CPT_GermanCodes
 		End Function
 
 		Public Shared Function GetInnerSkinFriction_Table5(ByRef qc As Double, ByRef IsServiceValue As Boolean,
-												 ByVal percentile As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+												 ByVal percentile As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 			'input qc can be any units depending on MyI
 			'output values kPa = kN/m2 (consistent with German values)
 
@@ -561,7 +561,7 @@ Module MOD_CPT_GermanCodes
 		''' <param name="settlement_ratio">s/Rck;  where s is settlement, Rck is Neighbor Diameter</param>
 		''' <param name="percentile">value between 0-100</param>
 		''' <returns></returns>
-		Public Shared Function GetBoredPileBaseResistance_NonCohesive(ByRef qc As Double, settlement_ratio As Double, percentile As Double, ByRef MyI As MODprojectInfo.ProjectInformation, HasEnlargedBase As Boolean) As Double
+		Public Shared Function GetBoredPileBaseResistance_NonCohesive(ByRef qc As Double, settlement_ratio As Double, percentile As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, HasEnlargedBase As Boolean) As Double
 
 			Dim lQC As Double = qc
 			Dim mult As Double = 1
@@ -589,7 +589,7 @@ Module MOD_CPT_GermanCodes
 		''' <param name="qc">cone resistance</param>
 		''' <param name="percentile">desired percentile from 0-100</param>
 		''' <returns></returns>
-		Public Shared Function GetBoredPileSkinFriction_NonCohesive(ByRef qc As Double, percentile As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+		Public Shared Function GetBoredPileSkinFriction_NonCohesive(ByRef qc As Double, percentile As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 			Dim lqc As Double = qc
 			Dim mult As Double = 1
 			If MyI.UnitSystem <> 2 Then
@@ -613,7 +613,7 @@ Module MOD_CPT_GermanCodes
 		''' <param name="settlement_ratio">s/Rck;  where s is settlement, Rck is Neighbor Diameter</param>
 		''' <param name="percentile">value between 0-100</param>
 		''' <returns></returns>
-		Public Shared Function GetBoredPileBaseResistance_Cohesive(ByRef cu As Double, settlement_ratio As Double, percentile As Double, ByRef MyI As MODprojectInfo.ProjectInformation, HasEnlargedBase As Boolean) As Double
+		Public Shared Function GetBoredPileBaseResistance_Cohesive(ByRef cu As Double, settlement_ratio As Double, percentile As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, HasEnlargedBase As Boolean) As Double
 
 			Dim lcu As Double = cu
 			Dim mult As Double = 1
@@ -642,7 +642,7 @@ Module MOD_CPT_GermanCodes
 		''' <param name="cu">undrained cohesive strength</param>
 		''' <param name="percentile">desired percentile from 0-100</param>
 		''' <returns></returns>
-		Public Shared Function GetBoredPileSkinFriction_Cohesive(ByRef cu As Double, percentile As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+		Public Shared Function GetBoredPileSkinFriction_Cohesive(ByRef cu As Double, percentile As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
 			'kPa
 			Dim lcu As Double = cu

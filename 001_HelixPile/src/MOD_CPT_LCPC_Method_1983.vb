@@ -93,7 +93,7 @@ Module MOD_CPT_LCPC_Method_1983
         ''' PILEMAT_EXT = 2, and IA otherwise. Type 2 gives IIA when PILEMAT_EXT = 2, and IB
         ''' otherwise. All other types give IA.
         ''' </summary>
-        Function ReturnPileGroupSIDE(ByRef PILE_TYPE As Integer, ByRef PILEMAT_EXT As Integer, DIAM As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Integer
+        Function ReturnPileGroupSIDE(ByRef PILE_TYPE As Integer, ByRef PILEMAT_EXT As Integer, DIAM As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Integer
 
             ReturnPileGroupSIDE = SideGroup_IA
 
@@ -162,7 +162,7 @@ Module MOD_CPT_LCPC_Method_1983
         ''' Soil type 4 uses the chalk curves. A soil type outside 0 to 4 returns the default 0,
         ''' which is SIDE_CLAY_IA.
         ''' </summary>
-        Function SelectSideCurve(ByRef SOILTYPE As Integer, ByRef PILE_TYPE As Integer, ByRef PILEMAT_EXT As Integer, ByRef DIAM As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Integer
+        Function SelectSideCurve(ByRef SOILTYPE As Integer, ByRef PILE_TYPE As Integer, ByRef PILEMAT_EXT As Integer, ByRef DIAM As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Integer
 
             Select Case ReturnPileGroupSIDE(PILE_TYPE, PILEMAT_EXT, DIAM, MyI)
 
@@ -236,7 +236,7 @@ Module MOD_CPT_LCPC_Method_1983
             End Select
 
         End Function
-        Function Return_fs(ByRef PILETYPE As Integer, ByRef PILEMAT_EXT As Integer, ByRef DIAM As Double, ByRef qC As Double, ByRef SOILTYPE As Integer, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Function Return_fs(ByRef PILETYPE As Integer, ByRef PILEMAT_EXT As Integer, ByRef DIAM As Double, ByRef qC As Double, ByRef SOILTYPE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim II As Integer = SelectSideCurve(SOILTYPE, PILETYPE, PILEMAT_EXT, DIAM, MyI)
 
@@ -245,7 +245,7 @@ Module MOD_CPT_LCPC_Method_1983
             Return CapMethodsFS(II).CapMethods(0).ReturnVal(qC, MyI)
         End Function
 
-        Function Return_Qult(ByRef PILETYPE As Integer, ByRef qC As Double, ByRef SOILTYPE As Integer, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Function Return_Qult(ByRef PILETYPE As Integer, ByRef qC As Double, ByRef SOILTYPE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             ' PILETYPE affects the tip result only through the group selection.
             Dim II As Integer = SelectTipCurve(SOILTYPE, PILETYPE)
             Return TipMethodsFS(II).CapMethods(0).ReturnVal(qC, MyI)

@@ -59,7 +59,7 @@ Module MOD_CPT_LPC_Method
         ''' Returns the side curve positions to be averaged. PlasticityIndex does not affect the
         ''' choice, and soil types outside 0 to 3 return an empty list.
         ''' </summary>
-        Function SideCurvesApplicable(ByRef LPC_PILE_TYPE As Integer, ByRef qC As Double, ByRef SOIL_TYPE As Integer, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef PERCENT_FINES As Double, ByRef PlasticityIndex As Double) As List(Of Integer)
+        Function SideCurvesApplicable(ByRef LPC_PILE_TYPE As Integer, ByRef qC As Double, ByRef SOIL_TYPE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PERCENT_FINES As Double, ByRef PlasticityIndex As Double) As List(Of Integer)
 
             Dim res As New List(Of Integer)
 
@@ -139,7 +139,7 @@ Module MOD_CPT_LPC_Method
         ''' The section type is first mapped to an LPC pile type. Soil type, fines and
         ''' plasticity index are read from SL.
         ''' </summary>
-        Public Function Return_fs(ByRef CONC_SECTION_TYPE As Integer, ByRef qC As Double, ByRef SL As Soil, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function Return_fs(ByRef CONC_SECTION_TYPE As Integer, ByRef qC As Double, ByRef SL As Soil, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim L1 As Integer = ReturnLPCL_PileType(CONC_SECTION_TYPE)
 
@@ -150,7 +150,7 @@ Module MOD_CPT_LPC_Method
         ''' Curves in the list are weighted equally, so values 30 and 50 give 40. An empty list
         ''' returns 0.
         ''' </summary>
-        Function Return_fsBase(ByRef LPC_PILE_TYPE As Integer, ByRef qC As Double, ByRef SOIL_TYPE As Integer, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef PERCENT_FINES As Double, ByRef PlasticityIndex As Double) As Double
+        Function Return_fsBase(ByRef LPC_PILE_TYPE As Integer, ByRef qC As Double, ByRef SOIL_TYPE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PERCENT_FINES As Double, ByRef PlasticityIndex As Double) As Double
 
             Dim fact As Double = 0, L1 As New List(Of Double)
             Dim AC As New List(Of Integer)
@@ -174,7 +174,7 @@ Module MOD_CPT_LPC_Method
         ''' Soil types 1 and 2 use the clay and silt tip curve, and 0 and 3 use sand and gravel.
         ''' Any other soil type skips the lookup, and the function returns the default 0.
         ''' </summary>
-        Public Function Return_qUlt(ByRef qC As Double, ByRef SOIL_TYPE As Integer, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function Return_qUlt(ByRef qC As Double, ByRef SOIL_TYPE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim RESINDEX As Integer = -1
             Select Case SOIL_TYPE

@@ -292,7 +292,7 @@ Module MOD_CPTprofiler
 
         ' returns a cp profile starting from  CP
         '
-        Public Function SetCPSoilProfiles(ByRef ELref As Double, ByRef C As CPTlog, ByRef gwater As Double, ByRef MyI As ProjectInformation) As List(Of CPTprofiler)
+        Public Function SetCPSoilProfiles(ByRef ELref As Double, ByRef C As CPTlog, ByRef gwater As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As List(Of CPTprofiler)
             '
             SetFromCPTlog(C, MyI)
 
@@ -411,7 +411,7 @@ Module MOD_CPTprofiler
         ''' Single-CPT path. The soils are appended to SL, and MyB is rebuilt with a default top
         ''' layer plus one layer per profile.
         ''' </summary>
-        Public Sub SetSoilTypesAndBoring(ByRef ELref As Double, ByRef SL As List(Of Soil), ByRef C As CPTlog, ByRef MyB As Boring, ByRef gwater As Double, ByRef MyI As ProjectInformation, Optional ByVal ResetSoils As Boolean = False, Optional ByVal SetFromNormalDist As Boolean = False)
+        Public Sub SetSoilTypesAndBoring(ByRef ELref As Double, ByRef SL As List(Of Soil), ByRef C As CPTlog, ByRef MyB As Boring, ByRef gwater As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByVal ResetSoils As Boolean = False, Optional ByVal SetFromNormalDist As Boolean = False)
             Dim s1 As New List(Of CPTprofiler)
             '
             SetFromCPTlog(C, MyI)
@@ -461,7 +461,7 @@ Module MOD_CPTprofiler
             '
         End Sub
         '
-        Public Sub SetFromCPTlog(ByRef C As CPTlog, ByRef MyI As ProjectInformation, Optional ByVal IsRad As Boolean = False, Optional ByVal OptAdjustE As Boolean = True, Optional ByVal AdjustKoOCR As Boolean = True)
+        Public Sub SetFromCPTlog(ByRef C As CPTlog, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByVal IsRad As Boolean = False, Optional ByVal OptAdjustE As Boolean = True, Optional ByVal AdjustKoOCR As Boolean = True)
             ' 
             ' assume that K0 is the mean 
             CP.Clear()
@@ -541,7 +541,7 @@ Module MOD_CPTprofiler
 
 #Region "split profiles based on similar soil type"
         ' identified similar soil type layers
-        Public Sub SetSimilarSoilTypeLayers(ByRef SLP As List(Of CPTprofiler), ByRef MyI As ProjectInformation)
+        Public Sub SetSimilarSoilTypeLayers(ByRef SLP As List(Of CPTprofiler), ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' A run of consecutive samples with the same SoilType forms one profiler. If anything
             ' throws, SLP keeps the profilers built so far.
             SLP.Clear()
@@ -590,7 +590,7 @@ Module MOD_CPTprofiler
         ''' otherwise it is just removed. With Hmax 1 and HmaxAbove 3, a 0.8 layer under 2.5 is
         ''' merged and under 4 it is dropped.
         ''' </summary>
-        Public Sub RemoveMergeOddLayers(ByRef SLP As List(Of CPTprofiler), ByRef Hmax As Double, ByRef HmaxAbove As Double, ByRef gwater As Double, ByRef MyI As ProjectInformation)
+        Public Sub RemoveMergeOddLayers(ByRef SLP As List(Of CPTprofiler), ByRef Hmax As Double, ByRef HmaxAbove As Double, ByRef gwater As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
             If SLP.Count > 1 Then
                 For i1 As Integer = SLP.Count - 1 To 1 Step -1
@@ -632,7 +632,7 @@ Module MOD_CPTprofiler
         ''' samples starting at or above that profile's last end depth are added. The averages and
         ''' the clay mix are computed only when ResetAverage is True.
         ''' </summary>
-        Public Function MergeCPTprofilers(ByRef SL1 As CPTprofiler, ByRef SL2 As CPTprofiler, ByRef gwater As Double, ByRef MyI As ProjectInformation, Optional ByRef ResetAverage As Boolean = False) As CPTprofiler
+        Public Function MergeCPTprofilers(ByRef SL1 As CPTprofiler, ByRef SL2 As CPTprofiler, ByRef gwater As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByRef ResetAverage As Boolean = False) As CPTprofiler
             Dim SLC As New CPTprofiler
             Dim L1 As Double
 
@@ -693,7 +693,7 @@ Module MOD_CPTprofiler
 
 
 
-        Public Sub SplitCPTclayProfiles(ByRef SLP As List(Of CPTprofiler), ByRef SuDiffSTD As Double, ByRef Hmax As Double, ByRef gwater As Double, ByRef MyI As ProjectInformation)
+        Public Sub SplitCPTclayProfiles(ByRef SLP As List(Of CPTprofiler), ByRef SuDiffSTD As Double, ByRef Hmax As Double, ByRef gwater As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' Bottom-up, so inserting pieces at i does not shift the profiles still to be visited.
             For i As Integer = SLP.Count - 1 To 0 Step -1
                 If SLP(i).AverageSL.SoilType = Soil_Type.Clay Then
@@ -710,7 +710,7 @@ Module MOD_CPTprofiler
         '
         ' split cpt clay profiles based on average std.dev of su for diff su layers
         ' merge all layers with total height less the Hmax
-        Public Function SplitCPTclayProfile(ByRef SuDiffSTD As Double, ByRef Hmax As Double, ByRef gwater As Double, ByRef MyI As ProjectInformation) As List(Of CPTprofiler)
+        Public Function SplitCPTclayProfile(ByRef SuDiffSTD As Double, ByRef Hmax As Double, ByRef gwater As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As List(Of CPTprofiler)
             Dim SLP As New List(Of CPTprofiler)
             ' find upper and lower Su deviation values based on total Su average 
             Dim nThick As Integer = Hmax / (CP(0).EndDepth - CP(0).StartDepth)
@@ -809,7 +809,7 @@ Module MOD_CPTprofiler
         ''' Samples are copied, not shared with Me. The depths stay at zero until ResetDepths is
         ''' called.
         ''' </summary>
-        Public Function SetFromExisting(ByRef i1 As Integer, ByRef i2 As Integer, ByRef MyI As ProjectInformation) As CPTprofiler
+        Public Function SetFromExisting(ByRef i1 As Integer, ByRef i2 As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As CPTprofiler
             Dim SL1 As New CPTprofiler
 
             For i3 As Integer = i1 To i2
@@ -849,7 +849,7 @@ set_end:
         End Sub
 #End Region
 
-        Public Function SetAverageSoilProperties(ByRef MyI As ProjectInformation, Optional DoRound As Boolean = True) As Soil
+        Public Function SetAverageSoilProperties(ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional DoRound As Boolean = True) As Soil
             Dim SL As New Soil
 
             ' Integer division rounds to even: 4 samples pick index 2 and 6 samples pick index 2.

@@ -98,7 +98,7 @@ Module MOD_Concrete
     'REBAR DATE BASE
     Public Rebars() As Rebar
 
-    Public Sub SetUpAllDefaultRebars(ByRef R() As Rebar, ByRef MyI As ProjectInformation)
+    Public Sub SetUpAllDefaultRebars(ByRef R() As Rebar, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
         SetUpAllDefaultRebars(R, MyI.UnitSystem)
     End Sub
     ''' <summary>
@@ -971,7 +971,7 @@ Module MOD_Concrete
     End Function
 
 
-    Public Function W_Slab(ByRef S As ConcreteSection, ByVal MyU As Integer, ByRef MyI As ProjectInformation, ByRef g As Double) As Double
+    Public Function W_Slab(ByRef S As ConcreteSection, ByVal MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef g As Double) As Double
         'This routine will return the slab cross sectional area for the wall and predefined hinged sections
         'Will convert units to be usable and it will return the area. Just treated as a simplified section with the lowest value
         Dim A As Double
@@ -1483,7 +1483,7 @@ EndOfCalc:
     ''' Minimum flexural steel area for code index nC. Only index 0 has a formula; other indexes
     ''' return 0.
     ''' </summary>
-    Public Function Concrete_Amin(ByVal nC As Integer, ByVal S As MOD_ConcreteSections.ConcreteSection) As Double
+    Public Function Concrete_Amin(ByVal nC As Integer, ByVal S As SectionModule.ConcreteSection) As Double
 
         Select Case nC
             Case 0  'ACI 318-08
@@ -1504,7 +1504,7 @@ EndOfCalc:
     ''' <summary>
     ''' Only nC = 0 returns a value, 6 percent of S.A. Other indexes return 0.
     ''' </summary>
-    Public Function Concrete_Asmax_Comp(ByVal nC As Integer, ByVal S As MOD_ConcreteSections.ConcreteSection) As Double
+    Public Function Concrete_Asmax_Comp(ByVal nC As Integer, ByVal S As SectionModule.ConcreteSection) As Double
 
         Select Case nC
             Case 0 'ACI 318-08, 10.9.12
@@ -1521,7 +1521,7 @@ EndOfCalc:
     Public Function ShrinkageReinforcementRatio(ByRef Icode As Integer, ByRef Fy As Double, ByRef Fc As Double,
                                                 ByRef MyU As Integer, ByRef Smax As Double, ByRef IsGFRP As Boolean,
                                                 ByRef M As MOD_GFRP_Material.GFRP_Material, ByRef Rs As Rebar,
-                                                ByRef MyI As ProjectInformation) As Double
+                                                ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim UserFyLimit As Double = Fy
 
         Dim UC As UnitConversion
@@ -1568,11 +1568,11 @@ EndOfCalc:
     ''' sqrt((P*FS/Pu)^2 + (M*FS/Mu)^2) &lt;= 1. When none passes and IncreaseThickness is set, H
     ''' grows by DSslab while below Dmax. Returns True when a layout was found.
     ''' </summary>
-    Public Function Redesign_WallSlab_Bottom(ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Function Redesign_WallSlab_Bottom(ByRef S As SectionModule.ConcreteSection,
                                              ByVal M As Double, ByVal P As Double,
                                              ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As MOD_Concrete.Rebar, ByVal Smin As Double,
                                              ByVal Smax As Double, ByVal DS As Double, ByVal IncreaseThickness As Boolean,
-                                             ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInformation,
+                                             ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInfoHelper.ProjectInfo2,
                                              ByRef MCONC() As MOD_Materials.StructuralMaterial)
         Dim i As Integer
         Dim Pu As Double
@@ -1889,11 +1889,11 @@ EndOfFunction:
     ''' The same search as Redesign_WallSlab_Bottom, applied to the top layer RStop, with top-side
     ''' bending in the flexural call.
     ''' </summary>
-    Public Function Redesign_WallSlab_Top(ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Function Redesign_WallSlab_Top(ByRef S As SectionModule.ConcreteSection,
                                           ByVal M As Double, ByVal P As Double,
                                           ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As MOD_Concrete.Rebar, ByVal Smin As Double,
                                           ByVal Smax As Double, ByVal DS As Double, ByVal IncreaseThickness As Boolean,
-                                          ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInformation,
+                                          ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInfoHelper.ProjectInfo2,
                                           ByRef MCONC() As MOD_Materials.StructuralMaterial)
         'This routine will make sure the section is capable of doing its job while subjected to moment. If not
         'it will increase reinforcement whenever possible. If it is not possible to increase
@@ -2172,11 +2172,11 @@ EndOfFunction:
     ''' The same search for a circular column. Bars are spread around the circle of diameter H -
     ''' 2*C, Smini is their arc spacing, and CIRCOL_Mult gives the moment capacity.
     ''' </summary>
-    Public Function Redesign_WallSlab_CIRcolTop(ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Function Redesign_WallSlab_CIRcolTop(ByRef S As SectionModule.ConcreteSection,
                                           ByVal M As Double, ByVal P As Double,
                                           ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As MOD_Concrete.Rebar, ByVal Smin As Double,
                                           ByVal Smax As Double, ByVal DS As Double, ByVal IncreaseThickness As Boolean,
-                                          ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInformation,
+                                          ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInfoHelper.ProjectInfo2,
                                           ByRef MCONC() As MOD_Materials.StructuralMaterial,
                                           ByRef MREB() As MOD_Materials.StructuralMaterial)
         'This routine will make sure the section is capable of doing its job while subjected to moment. If not
@@ -2470,7 +2470,7 @@ EndOfFunction:
     ''' per length unit and rotated THETA degrees. Shear legs are drawn first as lines, then the top
     ''' and bottom bars.
     ''' </summary>
-    Public Sub Draw_SlabSection(ByRef g As Drawing.Graphics, ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Sub Draw_SlabSection(ByRef g As Drawing.Graphics, ByRef S As SectionModule.ConcreteSection,
                                 ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCL As Double,
                                 ByRef Fcolor As Drawing.Color)
         Dim x2 As Integer, y2 As Integer
@@ -2620,7 +2620,7 @@ EndOfFunction:
     ''' Same outline and bars, with a chosen line colour and an optional dash. There are no shear
     ''' legs and no 200-bar limit.
     ''' </summary>
-    Public Sub Draw_SlabSection(ByRef g As Drawing.Graphics, ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Sub Draw_SlabSection(ByRef g As Drawing.Graphics, ByRef S As SectionModule.ConcreteSection,
                                 ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCL As Double,
                                 ByRef Fcolor As Drawing.Color, ByRef Lcolor As Drawing.Color, ByRef UseDashB As Boolean)
         Dim x2 As Integer, y2 As Integer
@@ -2731,7 +2731,7 @@ EndOfFunction:
     ''' <summary>
     ''' Separate X and Y scales; bar circles use SCLX for their size.
     ''' </summary>
-    Public Sub Draw_SlabSectionDistortedScale(ByRef g As Drawing.Graphics, ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Sub Draw_SlabSectionDistortedScale(ByRef g As Drawing.Graphics, ByRef S As SectionModule.ConcreteSection,
                                 ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLX As Double, ByRef SCLY As Double,
                                 ByRef Fcolor As Drawing.Color, ByRef Lcolor As Drawing.Color, ByRef UseDashB As Boolean)
         Dim x2 As Integer, y2 As Integer
@@ -2844,7 +2844,7 @@ EndOfFunction:
     ''' Top bars span Bf and bottom bars span Tw. Inner flange bars, a second web layer and side
     ''' bars are drawn when defined.
     ''' </summary>
-    Public Sub Draw_TSlabSection(ByRef g As Drawing.Graphics, ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Sub Draw_TSlabSection(ByRef g As Drawing.Graphics, ByRef S As SectionModule.ConcreteSection,
                                 ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCL As Double,
                                 ByRef Fcolor As Drawing.Color)
         Dim X1 As Integer
@@ -3006,7 +3006,7 @@ EndOfFunction:
             Next
         End If
     End Sub
-    Sub DrawHorizontalReinforcementLayer(ByRef g As Drawing.Graphics, ByRef RS As MOD_ConcreteSections.ReinforcementLayer,
+    Sub DrawHorizontalReinforcementLayer(ByRef g As Drawing.Graphics, ByRef RS As SectionModule.ReinforcementLayer,
                                    ByRef xDraw As Double, ByRef Twidth As Double, ByRef Xo As Integer, ByRef Yo As Integer,
                        ByRef THETA As Double, ByRef THETArad As Double, ByRef SCL As Double,
                        ByRef Yinit As Double, ByRef nBar As Integer)
@@ -3068,7 +3068,7 @@ EndOfFunction:
     ''' Reversed T, with the web at the -X end and the flange toward +X. Top bars span Tw and bottom
     ''' bars span Bf.
     ''' </summary>
-    Public Sub Draw_TSlabSectionReversed(ByRef g As Drawing.Graphics, ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Sub Draw_TSlabSectionReversed(ByRef g As Drawing.Graphics, ByRef S As SectionModule.ConcreteSection,
                                 ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCL As Double,
                                 ByRef Fcolor As Drawing.Color)
         Dim X1 As Integer
@@ -3200,7 +3200,7 @@ EndOfFunction:
     ''' first.
     ''' </summary>
     Public Sub GeneratePath_SlabSection(ByRef grp As Drawing.Drawing2D.GraphicsPath,
-                                 ByRef S As MOD_ConcreteSections.ConcreteSection,
+                                 ByRef S As SectionModule.ConcreteSection,
                                  ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCL As Double)
         Dim X1 As Integer
         Dim Y1 As Integer
@@ -3255,7 +3255,7 @@ EndOfFunction:
     ''' Same path with separate X and Y scales.
     ''' </summary>
     Public Sub GeneratePath_SlabSectionDistortedSlace(ByRef grp As Drawing.Drawing2D.GraphicsPath,
-                                 ByRef S As MOD_ConcreteSections.ConcreteSection,
+                                 ByRef S As SectionModule.ConcreteSection,
                                  ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLX As Double, ByRef SCLY As Double)
         Dim X1 As Integer
         Dim Y1 As Integer
@@ -3445,7 +3445,7 @@ EndOfFunction:
                                 ByVal P As Double, ByVal R_Spiral As Boolean,
                           ByVal Fspy As Double, ByVal Asp As Double,
                           ByRef EyREB As Double,
-                          ByRef MyI As ProjectInformation) As Double
+                          ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim Nreb As Integer = S.RStop(0).N
         Dim i As Integer
         Dim Dc As Double
@@ -3500,7 +3500,7 @@ EndOfFunction:
                               ByVal Ks As Double, ByVal IsSpiral As Boolean,
                               ByVal Fy As Double, ByVal Fc As Double,
                               ByVal Fspy As Double, ByVal Asp As Double,
-                              ByRef MyI As ProjectInformation) As Double
+                              ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim A As Double
         Dim alpha As Double = 0.8
         Dim i As Integer
@@ -3532,7 +3532,7 @@ EndOfFunction:
     Public Function CIRCOL_Mo(ByRef XR() As Double, ByRef YR() As Double, ByRef AR() As Double,
                             ByRef Dc As Double, ByRef Fy As Double, ByRef Fc As Double,
                             ByVal Es As Double, ByRef Econc As Double, ByVal MyU As Integer,
-                            ByRef MyI As ProjectInformation)
+                            ByRef MyI As ProjectInfoHelper.ProjectInfo2)
         Dim ecu As Double
         Dim FIRST_XR As Double = XR(0)
         Dim LAST_XR As Double = XR(0)
@@ -3625,7 +3625,7 @@ EndOfFunction:
                                     ByVal IsSpiral As Boolean, ByVal Fspy As Double, ByVal Asp As Double,
                                     ByRef MCONC() As MOD_Materials.StructuralMaterial,
                                     ByRef MREB() As MOD_Materials.StructuralMaterial,
-                                    ByRef MyI As ProjectInformation) As Double
+                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim ST As New MOD_ConcreteSections.ConcreteSection(0)
         Dim P1 As Double
         Dim PMAX As Double
@@ -3664,7 +3664,7 @@ EndOfFunction:
     ''' compression fibre to Fc, neither below 0. A &lt;= 0 gives 0.
     ''' </summary>
     Public Function PlainConcrete_Mcap(ByRef Sxx As Double, ByRef A As Double, ByRef P As Double, ByRef Ft As Double,
-                                       ByRef Fc As Double, ByRef MyU As Integer, ByRef MyI As ProjectInformation) As Double
+                                       ByRef Fc As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim Mt As Double, Mc As Double
         Dim CF As Double = 1
         Dim CL As Double = 1
@@ -3689,7 +3689,7 @@ EndOfFunction:
     ''' </summary>
     Public Function PlainConcrete_McapMinFc(ByRef Sxx As Double, ByRef A As Double, ByRef P As Double, ByRef M As Double,
                                             ByRef FcTP As Double, ByRef MyU As Integer, ByRef FS As Double,
-                                            ByRef MyI As ProjectInformation) As Double
+                                            ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim Fmax As Double
         Dim CS As Double = 1
         Dim CL As Double = 1
@@ -4063,7 +4063,7 @@ exhand:
     ''' converted to the base system, and the result is converted back.
     ''' </summary>
     Public Function Vconc_Cap_Slab(ByRef SL As ConcreteSection, ByRef Av1 As Double, ByRef Sv1 As Double,
-                                   ByRef Vu As Double, ByRef MyI As ProjectInformation) As Double
+                                   ByRef Vu As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim UN As Integer
         Dim Fcp As Double
         Dim Fyp As Double
@@ -4112,7 +4112,7 @@ exhand:
     ''' <summary>
     ''' Av is taken from the Rv bar over width Bf at spacing Sh, and Sv from the section.
     ''' </summary>
-    Public Function Vconc_Cap_Slab(ByRef SL As ConcreteSection, ByRef Vu As Double, ByRef MyI As ProjectInformation) As Double
+    Public Function Vconc_Cap_Slab(ByRef SL As ConcreteSection, ByRef Vu As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim UN As Integer
         Dim Fcp As Double
         Dim Fyp As Double
@@ -4176,7 +4176,7 @@ exhand:
     ''' Returns FR*2*sqrt(f'c) as a stress in the caller's units for Icode 0; other codes return 0.
     ''' Fc1 = 4 ksi and FR = 0.75 give about 94.9 psi, which is 0.0949 in ksi.
     ''' </summary>
-    Public Function VFrFvc_ACI318(ByRef Icode As Integer, ByRef Fc1 As Double, ByRef FR As Double, ByRef MyU As Integer, ByRef MyI As ProjectInformation) As Double
+    Public Function VFrFvc_ACI318(ByRef Icode As Integer, ByRef Fc1 As Double, ByRef FR As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim L As Double = Fc1
         Dim T As Double
         Dim EL As Double = 1000

@@ -264,7 +264,7 @@ Module MOD_DCP
                                                ByRef ST As Stage,
                                                ByRef MyB As Boring,
                                                ByRef MySoils As List(Of Soil),
-                                               ByRef tempUserCode As General_SoilCode,
+                                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                ByRef SPA As SPT_Bearing_Analysis,
                                                ByRef EL As Double, ByRef X As Double,
                                                ByVal Steps As Double, ByVal Dplus As Double,
@@ -273,7 +273,7 @@ Module MOD_DCP
                                                ByRef EsoilAve As Double,
                                                ByRef GsoilAve As Double,
                                                ByRef MyNSPT As Double,
-                                               ByRef MyXL As MyXML_Result,
+                                               ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                ByRef PILETYPE As Integer,
                                                ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
             ' Steps arrives as Double and is rounded into ND, so the loop runs ND+1 samples.
@@ -365,7 +365,7 @@ Module MOD_DCP
                                                ByRef ST As Stage,
                                                ByRef MyB As Boring,
                                                ByRef MySoils As List(Of Soil),
-                                               ByRef tempUserCode As General_SoilCode,
+                                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                ByRef SPA As SPT_Bearing_Analysis,
                                                ByRef EL As Double, ByRef X As Double,
                                                ByVal Steps As Double, ByVal Dplus As Double,
@@ -374,7 +374,7 @@ Module MOD_DCP
                                                ByRef EsoilAve As Double,
                                                ByRef GsoilAve As Double,
                                                ByRef MyNSPT As Double,
-                                               ByRef MyXL As MyXML_Result,
+                                               ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                ByRef PILETYPE As Integer,
                                                ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
             Dim ND As Integer = Steps
@@ -455,11 +455,11 @@ Module MOD_DCP
         End Function
 
         Sub DrawDCPgraph(ByRef g As Graphics,
-                         ByRef MyInfo As ProjectInformation,
+                         ByRef MyInfo As ProjectInfoHelper.ProjectInfo2,
                          ByRef SCLy As Double, ByRef Ymax As Double,
                          ByRef Xo As Integer, ByRef Yo As Integer,
                          ByRef MyFontTitle As Font, ByRef MyFont As Font,
-                         ByRef MyWidth As Integer, ByRef MyGS As GraphSetting,
+                         ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings,
                          ByRef DS As DesignSection, ByRef AddYtittle As Integer)
             ' Any drawing error jumps to L0, and the rest of the graph is skipped without notice.
             On Error GoTo L0
@@ -603,10 +603,10 @@ L0:
         Public Function SetFrictionAtElevation(ByRef MyDepth1 As Double,
                                   ByRef MySL As Soil,
                                   ByRef MySVE As Double,
-                                  ByRef tempUserCode As General_SoilCode,
+                                  ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                   ByRef EQ_TYPE1 As Integer, ByRef IsRad As Boolean,
-                                  ByRef MyI As ProjectInformation,
-                                  ByRef MyXL As MyXML_Result,
+                                  ByRef MyI As ProjectInfoHelper.ProjectInfo2,
+                                  ByRef MyXL As FormulaFormatting.FractionBuilder,
                                   ByRef N60 As Double,
                                   ByRef NsptUsed As Double,
                                   ByRef N60_NoDepthCorr As Double,
@@ -729,7 +729,7 @@ L0:
         End Function
         Public Function SetUndrainedStrengthAtElevation(ByRef MyDepth1 As Double,
                                           ByRef MySL As Soil, ByRef MySVE As Double,
-                                          ByRef tempUserCode As General_SoilCode, ByRef MyXL As MyXML_Result, ByRef N10 As Double) As Double
+                                          ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef N10 As Double) As Double
             ' Returns 0 unless the soil is type 1 with a positive N10.
             Dim N101 As Double
             N101 = GetN10atDepth(MyDepth1)
@@ -757,7 +757,7 @@ L0:
 
         Public Function SetElasticityAtElevation(ByRef MyDepth1 As Double,
                                           ByRef MySL As Soil, ByRef MySVE As Double,
-                                          ByRef tempUserCode As General_SoilCode) As Double
+                                          ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
 
             ' Soil types 5 and any unlisted type keep the soil's own E.
             SetElasticityAtElevation = MySL.E
@@ -806,7 +806,7 @@ L0:
         ''' Like SetElasticityAtElevation without the fines blend. Type 5 and unlisted types return
         ''' 0, because there is no soil default here.
         ''' </summary>
-        Public Function SetElasticityFromSPT(ByRef MySoilType As Integer, ByRef Nvalue As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function SetElasticityFromSPT(ByRef MySoilType As Integer, ByRef Nvalue As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
 
             Dim MySPT As Double = Nvalue

@@ -2,7 +2,7 @@ Module MOD_DCP_TRM_MethodN10
     Public Class DCP_TRM_DuctileN10
 
 
-        Public Function Returnfs(ByRef SOIL_TYPE As Integer, ByRef N10 As Double, ByRef MyI As ProjectInformation, ByRef PercentP As Double, ByRef Depth As Double, ByRef svo As Double) As Double
+        Public Function Returnfs(ByRef SOIL_TYPE As Integer, ByRef N10 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PercentP As Double, ByRef Depth As Double, ByRef svo As Double) As Double
 
             If SOIL_TYPE = SoilType.Sand Then  'within the Sand range
 
@@ -30,7 +30,7 @@ Module MOD_DCP_TRM_MethodN10
 
         End Function
 
-        Public Function ReturnVal(ByRef N10 As Double, ByRef MyI As ProjectInformation, ByRef cFactor As Double, ByRef SOIL_TYPE As Integer) As Double
+        Public Function ReturnVal(ByRef N10 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef cFactor As Double, ByRef SOIL_TYPE As Integer) As Double
 
             Dim NFact As Double = N10
             NFact = Math.Min(NFact, 17)
@@ -74,7 +74,7 @@ Module MOD_DCP_TRM_MethodN10
         End Function
 
 
-        Public Function ReturnQult(ByRef SOIL_TYPE As Integer, ByRef N10 As Double, ByRef MyI As ProjectInformation, ByRef PercentP As Double, ByRef Depth As Double, ByRef svo As Double) As Double
+        Public Function ReturnQult(ByRef SOIL_TYPE As Integer, ByRef N10 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PercentP As Double, ByRef Depth As Double, ByRef svo As Double) As Double
 
             If SOIL_TYPE = SoilType.Sand Then  'within the Sand range
 

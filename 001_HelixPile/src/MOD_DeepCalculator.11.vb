@@ -284,7 +284,7 @@ Partial Module MOD_DeepCalculator
                                          ByRef F As Footing,
                                          ByRef P3 As Project3D_Deep,
                                          ByRef MySL As List(Of Soil),
-                                         ByRef UserSoilCodeIndex1 As General_SoilCode)
+                                         ByRef UserSoilCodeIndex1 As SoilCodeDefaults.SoilCodeSet)
 
             Dim LcBoring As New Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(LcBoring, False, False)
@@ -336,7 +336,7 @@ Partial Module MOD_DeepCalculator
             s.So(MyN) = (1 - Math.Sin(s.Fr(MyN))) * s.Sv(MyN)
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As Footing, ByRef MyN As Integer, ByRef DS As DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As General_SoilCode)
+        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As Footing, ByRef MyN As Integer, ByRef DS As DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             If DS.Stages(MyN).EQ_Use = False Then Exit Sub
             ' Soils are cloned once and the same list is passed for every wall result.
             Dim MyTempSoils As New List(Of Soil)
@@ -353,7 +353,7 @@ Partial Module MOD_DeepCalculator
 
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As General_SoilCode, ByRef MySoils As List(Of Soil))
+        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of Soil))
 
             Dim MyBoring = DS.BoringAtX(w.RES.x, MyN, P3.Soils)
             MOD_Seismic.SeismicWallResultCalculator.Calculate_Seismic_Pres(MyN, w, DS.Stages(MyN), MyBoring, tempUserCode, False, Nothing, DS, MySoils, False, Nothing, Nothing, P3)
@@ -427,7 +427,7 @@ Partial Module MOD_DeepCalculator
         ''' Only the first soil-code entry is used. Passive stresses are divided by F_RES, so F_RES
         ''' = 1.5 turns Sp = 30 into 20. Active and at-rest stresses are multiplied by F_DriveEarth.
         ''' </summary>
-        Public Shared Sub AdjustSideWallPressuresForSoilCode(ByRef MyN As Integer, ByRef F As Footing, ByRef tempUserCode As General_SoilCode)
+        Public Shared Sub AdjustSideWallPressuresForSoilCode(ByRef MyN As Integer, ByRef F As Footing, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             Dim LF_Kp As Double = tempUserCode.S(0).F_RES
             If LF_Kp <> 1.0 Then AdjustPassiveSoilPressuresDueToSoilCodeFooting(MyN, F, LF_Kp)
             Dim LF_Ka As Double = tempUserCode.S(0).F_DriveEarth

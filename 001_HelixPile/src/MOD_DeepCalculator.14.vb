@@ -11,7 +11,7 @@ Partial Module MOD_DeepCalculator
         ''' 0 for point loads, for loads on the wall, for sides skipped by IgnoreSide, and on any
         ''' exception.
         ''' </summary>
-        Public Shared Function SH_StripLoad(ByVal MyS As Surcharge, ByVal MyN As Integer, ByVal P As Dpoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef MyST As Stage, ByRef MyWinst As WallResults, ByRef DS As DesignSection, ByRef UseRigidityEquations As Boolean, ByRef CutOffAboveLoad As Double, ByRef P3 As Project3D_Deep, Optional ByVal IgnoreSide As Integer = 0) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
+        Public Shared Function SH_StripLoad(ByVal MyS As Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef MyST As Stage, ByRef MyWinst As WallResults, ByRef DS As DesignSection, ByRef UseRigidityEquations As Boolean, ByRef CutOffAboveLoad As Double, ByRef P3 As Project3D_Deep, Optional ByVal IgnoreSide As Integer = 0) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
             'Extended for multi-points load
             'MyWinst contains the wall in question (already copied from DS.WallResults(Winst))
             Dim IsSurfaceNew As Boolean
@@ -211,7 +211,7 @@ Partial Module MOD_DeepCalculator
         ''' Same slicing as the surface branch of SH_StripLoad, but every slice sits at elevation
         ''' ELsurface and is always treated as a surface load with the given Hwall.
         ''' </summary>
-        Public Function SH_StripLoad_ForceTreatAsSurfaceLoad(ByVal MyS As Surcharge, ByVal MyN As Integer, ByVal P As Dpoint, ByVal v As Double, ByRef DS As DesignSection, ByRef Hwall As Double, ByRef ELsurface As Double) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
+        Public Function SH_StripLoad_ForceTreatAsSurfaceLoad(ByVal MyS As Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByRef DS As DesignSection, ByRef Hwall As Double, ByRef ELsurface As Double) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
             'Extended for multi-points load
             'Copied from SH_StripLoad to treat the loads as cut
             Dim i As Integer, n As Integer = 50
@@ -274,7 +274,7 @@ Partial Module MOD_DeepCalculator
         ''' passes it to SH_LineLoad. The result is signed by which side of the centroid the point
         ''' lies on.
         ''' </summary>
-        Public Shared Function DH_StripLoad(ByVal q1 As Dpoint, ByVal q2 As Dpoint, ByVal P1 As Dpoint, ByVal P2 As Dpoint, ByVal P As Dpoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef ySUR As Double, ByRef UseRigidityEquations As Boolean, ByRef Hwall As Double, ByRef OptEquationMethod As Integer, ByRef MyI As ProjectInformation) As Double ' Lateral Load due to Rectangular Surcharge Load
+        Public Shared Function DH_StripLoad(ByVal q1 As GraphDrawing2.DataPoint, ByVal q2 As GraphDrawing2.DataPoint, ByVal P1 As GraphDrawing2.DataPoint, ByVal P2 As GraphDrawing2.DataPoint, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef ySUR As Double, ByRef UseRigidityEquations As Boolean, ByRef Hwall As Double, ByRef OptEquationMethod As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double ' Lateral Load due to Rectangular Surcharge Load
             Dim SH As Double
             Dim DZ As Double, DX As Double, xC As Double, yC As Double, Bload As Double, Wload As Double
             Dim i1 As Double, i2 As Double, j1 As Double, j2 As Double

@@ -30,7 +30,7 @@ Partial Module MOD_DeepCalculator
                                     ByRef DS As MOD_DesignSection.DesignSection,
                                     ByRef qPermCalculated As Double,
                                     ByRef IncludeFieldSurchargesB As Boolean,
-                                    ByRef sc As MOD_SoilCodes.SoilCodeCase,
+                                    ByRef sc As SoilCodeDefaults.SoilCodeCase,
                                     ByRef P3 As Project3D_Deep) As Double
             Calculate_SZ_StripLoads_AtPoint = 0
             Dim SumS, s_z As Double
@@ -92,7 +92,7 @@ Partial Module MOD_DeepCalculator
         ''' Splits the strip into NDiv = 50 pieces, turns each piece into a line load at its
         ''' resultant, and adds their vertical stresses.
         ''' </summary>
-        Public Shared Function SZ_StripLoad(ByRef MyS As Surcharge, ByVal MyN As Integer, ByVal P As MODgraphs.Dpoint, ByVal v As Double, ByVal IsSurface As Boolean,
+        Public Shared Function SZ_StripLoad(ByRef MyS As Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean,
                                             ByRef MyST As MOD_StageClass.Stage, ByRef MyW As MOD_WallResults.WallResults, ByRef P3 As Project3D_Deep) As Double
             Dim P1, P2, q1, q2 As MODgraphs.Dpoint
             Dim xi As Double
@@ -241,8 +241,8 @@ Partial Module MOD_DeepCalculator
         ''' Turns one trapezoidal piece into a line load; e.g. end intensities 10 and 20 over length
         ''' 2 give a resultant of 30.
         ''' </summary>
-        Public Shared Function DZ_StripLoad(ByVal q1 As MODgraphs.Dpoint, ByVal q2 As MODgraphs.Dpoint, ByVal P1 As MODgraphs.Dpoint, ByVal P2 As MODgraphs.Dpoint,
-                                            ByVal P As MODgraphs.Dpoint, ByVal v As Double, ByVal IsSurface As Boolean) As Double
+        Public Shared Function DZ_StripLoad(ByVal q1 As GraphDrawing2.DataPoint, ByVal q2 As GraphDrawing2.DataPoint, ByVal P1 As GraphDrawing2.DataPoint, ByVal P2 As GraphDrawing2.DataPoint,
+                                            ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean) As Double
             DZ_StripLoad = 0
             Try
                 Dim xc, zc, Qx, Qz, DX, DZ, dZs As Double
@@ -278,7 +278,7 @@ Partial Module MOD_DeepCalculator
         'source: Borielespie (1945), Carothers (1920), See also Harr (1966)
         Shared Function SH_LineLoad(ByVal MyPX As Double, ByVal MyPZ As Double, ByVal v As Double, ByVal DZ As Double, ByVal DX As Double, ByVal IsSurface As Boolean,
                                         ByRef d As Double, ByVal Hwall As Double, ByRef UseHwallEquationB As Boolean,
-                                        ByRef OptEquationApproach As Integer, ByRef MyI As ProjectInformation) As Double
+                                        ByRef OptEquationApproach As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             SH_LineLoad = 0
             ' Approaches 1 to 4 override the surface/buried choice below; 0 or less lets IsSurface
             ' and UseHwallEquationB decide.

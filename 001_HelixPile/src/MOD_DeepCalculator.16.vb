@@ -43,7 +43,7 @@ Partial Module MOD_DeepCalculator
         ''' <param name="DX"> positive if toward 'soil side'</param>
         ''' <returns>in the manual equation by Poulus and Davis Eq. 2.7a (also manual in Ciria Report)</returns>
         Public Shared Function SH_LineLoad(ByVal MyPX As Double, ByVal MyPZ As Double, ByVal v As Double,
-                            ByVal DZ As Double, ByVal DX As Double, IsSurface As Boolean, ByRef d As Double, ByVal Hwall As Double, ByRef UseHwallEquationB As Boolean, ByRef OptEquationApproach As Integer, ByRef MyXML As MyXML_Result, ByRef MyI As ProjectInformation) As Double
+                            ByVal DZ As Double, ByVal DX As Double, IsSurface As Boolean, ByRef d As Double, ByVal Hwall As Double, ByRef UseHwallEquationB As Boolean, ByRef OptEquationApproach As Integer, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
 
             Dim Theta As Double
@@ -527,7 +527,7 @@ EndSub:
         ''' </summary>
         Public Shared Sub StripSurcharges_ApplyFromVerticalStressAndKa(ByRef S1 As Surcharge, ByRef MyW As WallResults, ByRef ST As Stage, ByRef DS As DesignSection,
                                                                              ByRef MyN As Integer, THETAdegV As Double, ByRef MyLF As Double, ByRef IsTwoWay As Boolean,
-                                                                             ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As General_SoilCode,
+                                                                             ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                                              ByRef OptUseElasticityToSV As Boolean, ByRef MySoils As List(Of Soil), ByRef MyB As Boring,
                                                                              ByRef OptDistApproach As Integer, ByRef P3 As Project3D_Deep)
 

@@ -25,7 +25,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Sub StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(ByRef S1 As SurCharge, ByRef MyW As WallResults,
                                     ByRef ST As Stage, ByRef DS As DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double,
                                     ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
-                                    ByRef tempUserCode As General_SoilCode, ByVal OptIgnoreBelowExc As Boolean, ByRef P3 As Project3D_Deep)
+                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal OptIgnoreBelowExc As Boolean, ByRef P3 As Project3D_Deep)
 
             Dim nelmX As Integer = MyW.RES.EL.GetUpperBound(0)
             Dim NoSp As Integer = nelmX
@@ -110,7 +110,7 @@ Partial Module MOD_DeepCalculator
         Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStress(ByRef S1() As SurCharge, ByRef MyW As WallResults,
                                                     ByRef ST As Stage, ByRef DS As DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
-                                                    ByRef TempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
+                                                    ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
                                                     ByRef DR_Side As Integer, ByRef UseStandardFactorB As Boolean,
                                                     ByRef StandardFactor As Double, ByRef MySpaceS As String)
 
@@ -125,7 +125,7 @@ Partial Module MOD_DeepCalculator
                                                     ByRef ST As Stage, ByRef DS As DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef XlimLglobal As Double, ByRef XlimRglobal As Double,
-                                                    ByRef TempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
+                                                    ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
                                                     ByRef DR_Side As Integer, ByRef UseStandardFactorB As Boolean,
                                                     ByRef StandardFactor As Double, ByRef MySpaceS As String)
 
@@ -238,7 +238,7 @@ Partial Module MOD_DeepCalculator
 
         End Function
 
-        Public Overloads Shared Function StageSurfacePointsAreHorizontal(ByRef S() As Dpoint, ByRef xL As Double,
+        Public Overloads Shared Function StageSurfacePointsAreHorizontal(ByRef S() As GraphDrawing2.DataPoint, ByRef xL As Double,
                                         ByRef xR As Double, ByRef z As Double) As Boolean
             ' An empty range counts as horizontal; elevations are compared at 4 decimals.
             StageSurfacePointsAreHorizontal = True
@@ -577,7 +577,7 @@ Partial Module MOD_DeepCalculator
         Public Overloads Shared Sub LineLoad_ApplyToWallWithDistributionAngle(ByRef L As LineLoad, ByRef MyW As WallResults,
             ByRef ST As Stage, ByRef DS As DesignSection, ByRef MyN As Integer,
             ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
-            ByRef tempUserCode As General_SoilCode, ByRef OptUseElasticToSVE As Boolean,
+            ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef OptUseElasticToSVE As Boolean,
             ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef OptDistApproach As Integer,
             ByRef MyWi As WallInstance, ByRef P3 As Project3D_Deep)
 

@@ -2,7 +2,7 @@ Partial Module MOD_DeepCalculator
 
     Partial Public Class DeepCalculatorSimple
 
-        Public Shared Sub StripSurcharge_ApplyToVerticalOneDirection(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef XlimL As Double, ByRef XlimR As Double, ByRef THETAxRad1 As Double, ByRef EL() As Double, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double, ByRef LF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub StripSurcharge_ApplyToVerticalOneDirection(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef x As Double, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef XlimL As Double, ByRef XlimR As Double, ByRef THETAxRad1 As Double, ByRef EL() As Double, ByRef SVLI() As Double, ByRef SVLJ() As Double, ByRef SVRI() As Double, ByRef SVRJ() As Double, ByRef LF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             Dim i1, i2 As Integer
             Dim TTT As Double = THETAxRad1
@@ -301,7 +301,7 @@ Partial Module MOD_DeepCalculator
 
 #Region "Line Loads - Vertical"
 
-        Public Shared Sub LineLoad_ApplyToWallWithTriangularDistribution(ByRef L As MOD_LineLoads.LineLoad, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef MyWi As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub LineLoad_ApplyToWallWithTriangularDistribution(ByRef L As MOD_LineLoads.LineLoad, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyWi As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             ' THETAdeg holds radians, 90 minus STRIP_BETA converted. When soil friction is used it
             ' is replaced by FR of the soil 0.01 below the load.

@@ -15,9 +15,9 @@ Partial Module MOD_DeepCalculator
         ''' push direction, and finally optional division by StandardFactor.
         ''' </summary>
         Public Shared Function LoadFactor_StripSurcharge(ByRef MyN1 As Integer, ByRef MyL As Surcharge, ByRef MyIndex As Integer, ByRef DS As DesignSection, ByRef MyST As Stage,
-    ByRef tempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer,
+    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef DR_Side As Integer,
     ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef MySpaceS As String,
-    ByRef OptRecordXML As Boolean, ByRef MyXML As MyXML_Result
+    ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder
                     ) As Double
             Dim Vhelp As String
             Dim TempUnFavourLoadFactor, TempFavourLoadFactor As Double

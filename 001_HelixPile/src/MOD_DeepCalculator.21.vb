@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         ''' vertical load relative to the unfavorable direction, and it is then divided by
         ''' StandardFactor when UseStandardFactorB is set.
         ''' </summary>
-        Public Shared Function LoadFactor_StripSurchargeVerticalDirection(ByRef MyN1 As Integer, ByRef MyL As Surcharge, ByRef MyIndex As Integer, ByRef DS As DesignSection, ByRef MyST As Stage, ByRef tempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef UnfavorableDown As Boolean, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As MyXML_Result) As Double
+        Public Shared Function LoadFactor_StripSurchargeVerticalDirection(ByRef MyN1 As Integer, ByRef MyL As Surcharge, ByRef MyIndex As Integer, ByRef DS As DesignSection, ByRef MyST As Stage, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef UnfavorableDown As Boolean, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim EchoPart As String
             Dim tempFi As Double = 1
             Dim LoadCombinationDeterminationI As Integer = -1
@@ -212,7 +212,7 @@ Partial Module MOD_DeepCalculator
         ''' This takes the load lists from P3 and DS, the stage DS.Stages(MyN), and the rotation
         ''' from Wres.RES.xAxisRAD.
         ''' </summary>
-        Public Shared Function Calculate_SZ3D_AtPointQuick(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef DS As DesignSection, ByRef tempUserCode As General_SoilCode, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As Project3D_Deep, ByRef Wres As WallResults) As Double
+        Public Shared Function Calculate_SZ3D_AtPointQuick(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef DS As DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As Project3D_Deep, ByRef Wres As WallResults) As Double
             Dim THETArad As Double  'Rotation in xAxis
             THETArad = Wres.RES.xAxisRAD
             Return Calculate_SZ3D_AtPoint(MyN, P3.Buildings, P3.Footings, DS.LineLoads, DS.Surcharges, x, y, z, v, DS.Stages(MyN), Wres, DS, tempUserCode, qPERMcalculated, IncludeFieldSurchargesB, P3, THETArad)
@@ -225,7 +225,7 @@ Partial Module MOD_DeepCalculator
         ''' strips. Each source has its own Try, so a failure in one counts as zero and the others
         ''' still add.
         ''' </summary>
-        Public Shared Function Calculate_SZ3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of Building), ByRef FT As List(Of Footing), ByRef LL As List(Of LineLoad), ByRef SUR As List(Of Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As General_SoilCode, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As Project3D_Deep, ByRef THETArad As Double, Optional ByVal UseStandardFactorB As Boolean = False, Optional ByVal StandardFactor As Double = 1) As Double
+        Public Shared Function Calculate_SZ3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of Building), ByRef FT As List(Of Footing), ByRef LL As List(Of LineLoad), ByRef SUR As List(Of Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef qPERMcalculated As Boolean, ByRef IncludeFieldSurchargesB As Boolean, ByRef P3 As Project3D_Deep, ByRef THETArad As Double, Optional ByVal UseStandardFactorB As Boolean = False, Optional ByVal StandardFactor As Double = 1) As Double
 
             Dim lfMyN_N0k As Double = tempUserCode.S(0).F_LV
             Dim lfMyN_NAk As Double = tempUserCode.S(0).F_LP
@@ -286,7 +286,7 @@ Partial Module MOD_DeepCalculator
         End Function
 
 
-        Public Shared Function Calculate_SX3D_AtPointQuick(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef DS As DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As General_SoilCode, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep, ByRef Wres As WallResults) As Double
+        Public Shared Function Calculate_SX3D_AtPointQuick(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef DS As DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep, ByRef Wres As WallResults) As Double
             ' IgnoreSide is also passed as IgnoreSideStripSurcharges, so strip surcharges follow
             ' the same side filter here. When the full routine is called directly, strips default
             ' to 0.
@@ -298,7 +298,7 @@ Partial Module MOD_DeepCalculator
         ''' This sums the horizontal stress from each load type. As with the vertical sum, a failing
         ''' source counts as zero.
         ''' </summary>
-        Public Shared Function Calculate_SX3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of Building), ByRef FT As List(Of Footing), ByRef LL As List(Of LineLoad), ByRef SUR As List(Of Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As General_SoilCode, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep, Optional ByVal IgnoreSideStripSurcharges As Integer = 0) As Double
+        Public Shared Function Calculate_SX3D_AtPoint(ByRef MyN As Integer, ByRef BL As List(Of Building), ByRef FT As List(Of Footing), ByRef LL As List(Of LineLoad), ByRef SUR As List(Of Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DR_Side As Integer, ByRef SoilCase1 As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef UseRigidityEquations As Boolean, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep, Optional ByVal IgnoreSideStripSurcharges As Integer = 0) As Double
 
             Dim SXbuildings As Double
             Dim SXfooting As Double

@@ -13,7 +13,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Function Calc_SX3D_Footings_AtPoint(ByRef MyN As Integer, ByRef FT As List(Of Footing), ByRef ST As Stage, ByRef x As Double, ByRef y As Double,
                                                           ByRef z As Double, ByVal IgnoreSide As Integer, ByRef THETArad As Double, ByRef MyW As WallResults,
                                                           ByRef v As Double, ByVal DR_Side As Integer, ByRef DS As DesignSection,
-                                                          ByRef tempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef UseStandardFactorB As Boolean,
+                                                          ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef EchoString As String, ByRef UseStandardFactorB As Boolean,
                                                           ByRef StandardFactor As Double, ByRef tempWarningMindlin As Boolean, ByRef P3 As Project3D_Deep)
             Dim TempFactor, TempSXfooting, tempSX As Double
 

@@ -15,7 +15,7 @@ Partial Module MOD_DeepCalculator
 #Region "Setup SoilSprings"
 
 #Region "SetUpSPT"
-        Public Shared Sub Setup_SoilSpringStrengthSPT(ByRef MyEL As Double, ByRef MySP As MOD_SoilSpringDeepEX.SoilSpring, ByRef MySPT As SPT_Record, ByRef MyN As Integer, ByRef SL_EQ As Soil_Equations, ByRef tempUserCode As General_SoilCode, ByRef MySVE As Double, ByRef IsRAD As Boolean, ByRef MyI As ProjectInformation, ByRef MySVEcurrent As Double, AnalysisMethodTyp As Integer)
+        Public Shared Sub Setup_SoilSpringStrengthSPT(ByRef MyEL As Double, ByRef MySP As MOD_SoilSpringDeepEX.SoilSpring, ByRef MySPT As SPT_Record, ByRef MyN As Integer, ByRef SL_EQ As Soil_Equations, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySVE As Double, ByRef IsRAD As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVEcurrent As Double, AnalysisMethodTyp As Integer)
             ' This is the depth below the top of the SPT record. For example, TopEL 10 and node EL
             ' 4 give a depth of 6.
             Dim Elevation As Double = MySPT.TopEL - MyEL
@@ -72,8 +72,8 @@ Partial Module MOD_DeepCalculator
         End Sub
 #End Region
 #Region "Setup SoilSprings CPT"
-        Public Shared Sub Setup_SoilSpringStrengthsCPT(ByRef MyW As WallResults, ByRef SL_EQ As Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As ProjectInformation, ByRef DS As DesignSection,
-                                                       ByRef UserSoilCode1 As General_SoilCode, ByRef MyCPT As List(Of CPTlog), ByRef MyN As Integer, ByRef MySoils As List(Of Soil), ByRef MyST As Stage,
+        Public Shared Sub Setup_SoilSpringStrengthsCPT(ByRef MyW As WallResults, ByRef SL_EQ As Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection,
+                                                       ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CPTlog), ByRef MyN As Integer, ByRef MySoils As List(Of Soil), ByRef MyST As Stage,
                                                        ByRef Borings As List(Of Boring))
             ' The CPT index must lie within the list, otherwise no CPT adjustment is made for this
             ' stage.
@@ -88,8 +88,8 @@ Partial Module MOD_DeepCalculator
                 End If
             End If
         End Sub
-        Public Shared Sub SetUp_SoilSpringStrengthsCPTbase(ByRef MyW As WallResults, ByRef MyCPT As CPTlog, ByRef SL_EQ As Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As ProjectInformation,
-                                                           ByRef tempUserCode As General_SoilCode, ByRef MyN As Integer, ByRef YgroundInit As Double, ByRef MySoils As List(Of Soil), ByRef MyST As Stage)
+        Public Shared Sub SetUp_SoilSpringStrengthsCPTbase(ByRef MyW As WallResults, ByRef MyCPT As CPTlog, ByRef SL_EQ As Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
+                                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyN As Integer, ByRef YgroundInit As Double, ByRef MySoils As List(Of Soil), ByRef MyST As Stage)
             ' Each node carries four springs: left I/J and right I/J. Left springs use SvL and
             ' right springs use SvR. Column 0 is the initial stress and column MyN is the current
             ' stage. Only active springs are adjusted.
@@ -109,8 +109,8 @@ Partial Module MOD_DeepCalculator
             Next
         End Sub
         Public Shared Sub Setup_SoilSpringStrengthCPT(ByRef YgroundInit As Double, ByRef MyEL As Double, ByRef MySP As MOD_SoilSpringDeepEX.SoilSpring, ByRef MyCPT As CPTlog, ByRef MyN As Integer,
-                                                      ByRef SL_EQ As Soil_Equations, ByRef tempUserCode As General_SoilCode, ByRef MySVE As Double, ByRef IsRAD As Boolean,
-                                                      ByRef MyI As ProjectInformation, ByRef MySVEcurrent As Double, ByRef MySoils As List(Of Soil), ByRef MyST As Stage)
+                                                      ByRef SL_EQ As Soil_Equations, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySVE As Double, ByRef IsRAD As Boolean,
+                                                      ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVEcurrent As Double, ByRef MySoils As List(Of Soil), ByRef MyST As Stage)
             ' This is the depth below the initial ground level. For example, ground 12 and node 5
             ' give 7. The CPT is indexed by this depth, not by elevation.
             Dim Elevation As Double = YgroundInit - MyEL
@@ -212,7 +212,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         Public Shared Sub SetUp_SuSVE_ClayStrengthsAllStages(ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As List(Of Stage),
-                                                             ByRef UserSoilCode1 As General_SoilCode, ByRef OptUpdateSu As Boolean, ByRef MyI As ProjectInformation)
+                                                             ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef OptUpdateSu As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' Without OptUpdateSu, every stage takes its clay strength from the stresses in column
             ' MyNo. With it, each stage uses its own stress column. Stages with UndrainedAnalysis
             ' = 3 are always skipped.
@@ -231,7 +231,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
         Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As Stage,
-                                                    ByRef UserSoilCode1 As General_SoilCode, ByRef MyI As ProjectInformation)
+                                                    ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim F_Su As Double
             ' F_Su comes from the stage's single soil code, or from the user code when multiple
             ' codes are used, and is 1 otherwise.
@@ -245,7 +245,7 @@ Partial Module MOD_DeepCalculator
             SetUp_SuSVE_ClayStrengths(MyN, MyNo, MyW, MySoils, MyST, F_Su, MyI)
         End Sub
         Public Shared Sub SetUp_SuSVE_ClayStrengths(ByRef MyN As Integer, ByRef MyNo As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As Stage,
-                                                    ByRef LF_Su As Double, ByRef MyI As ProjectInformation)
+                                                    ByRef LF_Su As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
             Dim ClaySoilsUsingClaySVE As Integer
             Dim i As Integer
@@ -281,7 +281,7 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
         Public Shared Sub SetUpClaySoilSpringC_ForSuSVE(ByRef S As MOD_SoilSpringDeepEX.SoilSpring, ByRef MyN As Integer, ByRef LF_Su As Double, ByRef SVE_0 As Double, ByRef MySoils As List(Of Soil),
-                                                        ByRef MyST As Stage, ByRef MyI As ProjectInformation)
+                                                        ByRef MyST As Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' Inactive springs keep their strength for this stage.
             If S.IsActive(MyN) = False Then Exit Sub
             If MySoils(S.SoilIndex(MyN)).SoilType = 1 AndAlso MySoils(S.SoilIndex(MyN)).UseClaySVEslope = True Then
@@ -319,7 +319,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Sub SetUp_SoilSpringStandardProperties(ByRef MyB As Boring, ByRef MyW As WallResults, ByRef MyST As List(Of Stage), ByRef MyGWT As GroundWater,
                                                              ByRef MySoils As List(Of Soil), ByRef DS As DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
                                                              ByRef UseCustomLineMode As Boolean, ByRef Winst As WallInstance, ByRef MyScratch As ScratchWriter, ByRef P3 As Project3D_Deep,
-                                                             ByRef UserSoilCode1 As General_SoilCode)
+                                                             ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet)
 
             ' Springs come from the boring unless custom layer lines are used. Each path has its
             ' own variant when the design section has soil zones.
@@ -345,7 +345,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
         Public Shared Sub SetUp_SoilSpringStandardProp_BASE(ByRef MyB As Boring, ByRef MyW As WallResults, ByRef MyST As List(Of Stage), ByRef MyGWT As GroundWater,
-                                                            ByRef MySoils As List(Of Soil), ByRef UserSoilCode1 As General_SoilCode, ByRef DS As DesignSection, ByRef CheckActivationsB As Boolean,
+                                                            ByRef MySoils As List(Of Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As DesignSection, ByRef CheckActivationsB As Boolean,
                                                             ByRef Soils As List(Of Soil), ByRef SUPROFS As List(Of SuProfile))
             Dim nL As Integer = MyB.Nlayers()
             Dim ns As Integer = MyST.Count - 1

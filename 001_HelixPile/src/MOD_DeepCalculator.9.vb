@@ -15,7 +15,7 @@ Partial Module MOD_DeepCalculator
                                             ByRef MyST As MOD_StageClass.Stage,
                                             ByRef MyGWT As MODwater.GroundWaterStageData,
                                             ByRef MySoils As List(Of MODsoils.Soil),
-                                            ByRef UserSoilCode1 As MOD_SoilCodes.General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of MODsoils.Soil))
+                                            ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef Windex As Integer, ByRef Winst As MOD_WallResults.WallInstance, ByRef Soils As List(Of MODsoils.Soil))
 
             Dim n, nsoils, J As Integer
             nsoils = MyB.Nlayers

@@ -320,10 +320,10 @@ Partial Module MOD_DeepCalculator
                                                                             ByRef MyGWT As MODwater.GroundWater,
                                                                             ByRef MyB As MOD_BoringClass.Boring,
                                                                             ByRef MySoils As List(Of MODsoils.Soil),
-                                                                            ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                                                                            ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                                             ByRef UseCustomLineMode As Boolean,
                                                                             ByRef Windex As Integer,
-                                                                            ByRef MyI As MODprojectInfo.ProjectInformation,
+                                                                            ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                                             ByRef MyScratch As MOD_ScratchWriter.ScratchWriter,
                                                                             ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
@@ -340,8 +340,8 @@ Partial Module MOD_DeepCalculator
         ''' </summary>
         Public Shared Sub Calculate_WaterPressures(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, _
                                                    ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MyBR As MOD_BoringClass.Boring, _
-                                                   ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MySoils As List(Of MODsoils.Soil), _
-                                                   ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, _
+                                                   ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of MODsoils.Soil), _
+                                                   ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                                    ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByVal PlaceWaterPressuresFlowNet As Boolean, _
                                                     ByRef MyScratch As MOD_ScratchWriter.ScratchWriter, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 

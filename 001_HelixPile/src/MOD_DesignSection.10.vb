@@ -8,7 +8,7 @@ Partial Module MOD_DesignSection
     ''' step that throws is simply left out and the rest still draws. Later steps paint over earlier
     ''' ones, so the order of the blocks sets what lies on top.
     ''' </summary>
-    Public Sub UpdateExcavationStages(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As Stage, ByRef MyI As ProjectInformation, ByRef MyG As GraphSetting, ByRef MyN As Integer, ByVal Xo As Integer, ByVal Zo As Integer, ByVal ShowInfoOnSideB As Boolean, ByVal Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByVal OptShowY As Boolean, Optional ByRef ConsiderYlims As Boolean = False, Optional ByRef y3Dmin As Double = 0.0, Optional ByRef y3Dmax As Double = 0.0)
+    Public Sub UpdateExcavationStages(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByVal Xo As Integer, ByVal Zo As Integer, ByVal ShowInfoOnSideB As Boolean, ByVal Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByVal OptShowY As Boolean, Optional ByRef ConsiderYlims As Boolean = False, Optional ByRef y3Dmin As Double = 0.0, Optional ByRef y3Dmax As Double = 0.0)
 
         Dim Project = MOD_3D_Project.Project3D
 

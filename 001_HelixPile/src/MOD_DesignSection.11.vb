@@ -12,7 +12,7 @@ Partial Module MOD_DesignSection
 
     'Draws A Typical Stage of the Excavation
     Public Sub PrintStageSketch(ByRef MyF As Printing.PrintPageEventArgs, ByVal MyN As Integer, ByRef MyS As Stage,
-                                ByRef MyI As ProjectInformation, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Zo As Integer,
+                                ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Zo As Integer,
                                 ByRef MyWidth As Integer, ByRef MyHeight As Integer, Show_Env As Boolean, Fill_Env As Boolean, ByRef DS As DesignSection,
                                 ByRef Show_InfoOnSideB As Boolean, ByVal Show_AssumtionsInBottomB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByVal OptShowY As Boolean)
 
@@ -46,8 +46,8 @@ Partial Module MOD_DesignSection
     End Sub
 
     Sub DrawStageSurface(ByRef g As Graphics, ByVal MyXo As Integer, ByVal MyZo As Integer,
-                         ByRef MyS As Stage, ByRef MyI As ProjectInformation,
-                         ByRef MyG As GraphSetting, ByRef DS As DesignSection, ByRef MyFont As Font)
+                         ByRef MyS As Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
+                         ByRef MyG As GraphDrawing2.GraphSettings, ByRef DS As DesignSection, ByRef MyFont As Font)
 
         Dim npL As Integer
         ' ''''''''''' Draw Surface Curves
@@ -74,7 +74,7 @@ Partial Module MOD_DesignSection
     ''' least nData + 1 entries. Any error is shown in a message box and not passed to the caller.
     ''' </summary>
     Public Sub FillDataSeries(ByRef g As Graphics, ByRef target As Object, ByVal Xo As Double, ByVal Yo As Double,
-                               ByRef MyD As DataSeriesSettings, ByRef MyG As GraphSetting, ByRef Xval() As Double,
+                               ByRef MyD As GraphDrawing2.SeriesStyle, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xval() As Double,
                                    ByRef Yval() As Double, ByVal nData As Integer, ByVal MyFillColor As Color)
 
         Dim j As Integer
@@ -169,7 +169,7 @@ Partial Module MOD_DesignSection
     End Sub
 
     Public Sub DrawPileSupports(ByRef g As Graphics, ByRef MySP As List(Of Pile),
-                                ByRef MyG As GraphSetting, MyI As ProjectInformation, ByVal MyXo As Integer,
+                                ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyXo As Integer,
                                 ByVal MyYo As Integer, ByVal SCLLOAD As Double, ByRef StageCur As Integer,
                                 ByRef ShowTransparentB As Boolean, ByRef TranLevel1 As Integer, ByRef ShowStressCheckB As Boolean,
                                 ByRef ResultOptionB As Integer, ByRef MyFont As Font, ByRef DS As DesignSection)
@@ -236,7 +236,7 @@ Partial Module MOD_DesignSection
 
     End Sub
     Public Sub DrawPileCaps(ByRef g As Graphics, ByRef MyFT As List(Of Footing),
-                            ByRef MyG As GraphSetting, MyI As ProjectInformation, ByVal MyXo As Integer,
+                            ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyXo As Integer,
                                 ByVal MyYo As Integer, ByVal SCLLOAD As Double, ByRef StageCur As Integer,
                                 ByRef ShowTransparentB As Boolean, ByRef TranLevel1 As Integer, ByRef ShowStressCheckB As Boolean,
                                 ByRef ResultOptionB As Integer, ByRef MyFont As Font, ByRef DS As DesignSection, ByRef OptConsiderYlims As Boolean, ByRef y1Min As Double, ByRef y1Max As Double)
@@ -261,8 +261,8 @@ skipfc:
     ''' and no stone column stress graph. It also passes on the critical-failure and all-GEO-values
     ''' options in place of False and the global setting.
     ''' </summary>
-    Public Sub DrawPile(ByRef g As Graphics, ByVal MySP As Pile, ByRef MyG As GraphSetting,
-                        MyI As ProjectInformation, ByVal MyXo As Integer, ByVal MyYo As Integer, ByVal SCLLOAD As Double,
+    Public Sub DrawPile(ByRef g As Graphics, ByVal MySP As Pile, ByRef MyG As GraphDrawing2.GraphSettings,
+                        MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyXo As Integer, ByVal MyYo As Integer, ByVal SCLLOAD As Double,
                         ByRef StageCur As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel1 As Integer, ByRef ShowStressCheckB As Boolean,
                         ByRef ResultOptionB As Integer, ByRef MyFont As Font, ByRef DS As DesignSection, ByRef OptShowOnlyCriticalFailureB As Boolean, ByRef OptShow_AllGEOvalues As Boolean)
 

@@ -2,7 +2,7 @@ Imports System.Drawing.Drawing2D
 
 Partial Module MOD_DesignSection
 
-    Public Sub DrawPileAndLateralResult(ByRef g As Graphics, ByRef MyPIL As MOD_PileClass.Pile, ByRef MyG As MODgraphs.GraphSetting, MyI As MODprojectInfo.ProjectInformation, MyXo As Integer, MyYo As Integer,
+    Public Sub DrawPileAndLateralResult(ByRef g As Graphics, ByRef MyPIL As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer,
                                        SCLLOAD As Double, ByRef StageCur As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel1 As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer,
                                        ByRef MyFont As System.Drawing.Font, ByRef DS As DesignSection, ByRef OptShowOnlyCriticalFailureB As Boolean, ByRef OptShow_AllGEOvalues As Boolean, ByRef OptResultIntg As Integer,
                                        ByRef myGRAPHwidth As Integer, ByRef OptAxisType As Integer, ByRef OptShowCapacityV As Boolean)
@@ -103,8 +103,8 @@ Partial Module MOD_DesignSection
         End If
     End Sub
 
-    Public Sub DrawSupport(ByRef g As Graphics, MySP As MOD_PileClass.Pile, ByRef MyG As MODgraphs.GraphSetting,
-                           MyI As MODprojectInfo.ProjectInformation, MyXo As Integer, MyYo As Integer,
+    Public Sub DrawSupport(ByRef g As Graphics, MySP As MOD_PileClass.Pile, ByRef MyG As GraphDrawing2.GraphSettings,
+                           MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer,
                            SCLLOAD As Double, ByRef StageCur As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer,
                            ByRef MyFont As System.Drawing.Font, ByRef DS As DesignSection)
 
@@ -119,8 +119,8 @@ Partial Module MOD_DesignSection
 
     End Sub
     Public Sub DrawTieback(ByRef g As Graphics, MySP As Support, MyTB As MOD_Tiebacks.Tieback, MyStage As Integer, Xo As Integer, Yo As Integer,
-                       ByRef MyG As MODgraphs.GraphSetting,
-                           MyI As MODprojectInfo.ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer,
+                       ByRef MyG As GraphDrawing2.GraphSettings,
+                           MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer,
                        ByRef MyFont As System.Drawing.Font)
 
         Dim X1, X2, X3, Y1, Y2, Y3 As Integer
@@ -306,7 +306,7 @@ Partial Module MOD_DesignSection
     ''' The view scales about its center; Z below 1 zooms in, e.g. Left 0, Right 10 and Z 0.5 give
     ''' 2.5 to 7.5.
     ''' </summary>
-    Public Sub Zoom_InOut(ByRef MyI As MODprojectInfo.ProjectInformation, ByRef Z As Double, ByRef DS As DesignSection)
+    Public Sub Zoom_InOut(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Z As Double, ByRef DS As DesignSection)
         Dim NewXl As Double
         Dim NewXR As Double
         Dim Center As Double

@@ -6,7 +6,7 @@ Partial Module MOD_DesignSection
     ''' is still drawn.
     ''' </summary>
     Public Sub UpdateExcavationStagesOnlyPile(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer,
-ByRef MyHeight As Integer, ByRef MyS As Stage, ByRef MyI As ProjectInformation, ByRef MyG As GraphSetting, ByRef MyN As Integer,
+ByRef MyHeight As Integer, ByRef MyS As Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer,
                                              ByVal Xo As Integer, ByVal Zo As Integer, ShowInfoOnSideB As Boolean,
 Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean,
 ByRef DSindex As Integer, ByRef Show_AssumptionsB As Boolean,

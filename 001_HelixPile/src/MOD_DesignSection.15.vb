@@ -18,7 +18,7 @@ Partial Module MOD_DesignSection
     ''' ratio scale, the assumptions and soil code tables, the legend, the axes and the title. Each
     ''' part sits in its own Try, so a failure in one still lets the others draw.
     ''' </summary>
-    Public Sub UpdateExcavationStagesOnlyPileLateral(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As Stage, ByRef MyI As ProjectInformation, ByRef MyG As GraphSetting, ByRef MyN As Integer, Xo As Integer, Zo As Integer, ShowInfoOnSideB As Boolean, Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByRef Show_AssumptionsB As Boolean, ByRef MyPile As Pile, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef OptLatResultToShow As Integer, ByRef MyGraphWidth As Integer, ByRef AddDescribe As String, ByRef OptAxisType As Integer)
+    Public Sub UpdateExcavationStagesOnlyPileLateral(ByRef DS As DesignSection, ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyS As Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, Xo As Integer, Zo As Integer, ShowInfoOnSideB As Boolean, Show_AssumptionsInBottomB As Boolean, ByRef UseScreenFontsB As Boolean, ByRef MyDrawMyResults() As Boolean, ByRef DSindex As Integer, ByRef Show_AssumptionsB As Boolean, ByRef MyPile As Pile, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef OptLatResultToShow As Integer, ByRef MyGraphWidth As Integer, ByRef AddDescribe As String, ByRef OptAxisType As Integer)
 
         Dim GraphScaleGeneral As Double = 20 ' drawing scale: 20 kN/m per cm, or 0.5 kN/in per inch in US system
         Dim GraphScaleGeneralM As Double = 20 ' drawing scale: 20 kN/m per cm, or 0.5 kN/in per inch in US system
@@ -616,7 +616,7 @@ Partial Module MOD_DesignSection
         Return MyResult
     End Function
 
-    Public Sub Move_ProjectInfo(ByRef P As ProjectInformation, DX As Double, DZ As Double)
+    Public Sub Move_ProjectInfo(ByRef P As ProjectInfoHelper.ProjectInfo2, DX As Double, DZ As Double)
 
         P.Left = P.Left + DX
         P.Right = P.Right + DX
@@ -626,7 +626,7 @@ Partial Module MOD_DesignSection
     End Sub
 
 
-    Public Sub Move_GraphSetting(ByRef G As GraphSetting, DX As Double, DZ As Double)
+    Public Sub Move_GraphSetting(ByRef G As GraphDrawing2.GraphSettings, DX As Double, DZ As Double)
 
         G.Xmax = G.Xmax + DX
         G.Xmin = G.Xmin + DX

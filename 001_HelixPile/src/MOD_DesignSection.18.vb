@@ -491,7 +491,7 @@ Partial Module MOD_DesignSection
 
         End Sub
 
-        Public Sub Copy_Surface(ByRef S1() As Dpoint, ByRef S2() As Dpoint)
+        Public Sub Copy_Surface(ByRef S1() As GraphDrawing2.DataPoint, ByRef S2() As GraphDrawing2.DataPoint)
             Dim i As Integer
 
             Dim n1 As Integer = S1.GetUpperBound(0)

@@ -694,7 +694,7 @@ Partial Module MOD_DesignSection
             End If
         End Function
 
-        Public Sub Return_TempUserCode(ByRef i As Integer, ByRef tempUserCode As General_SoilCode)
+        Public Sub Return_TempUserCode(ByRef i As Integer, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             ' Same as the three-argument overload, using the current user code index.
             Dim j = Return_UserCodeIndex()
             Return_TempUserCode(i, j, tempUserCode)

@@ -265,7 +265,7 @@ Partial Module MOD_DesignSection
         End Try
 
     End Sub
-    Public Sub DrawSurcharges(ByRef g As System.Drawing.Graphics, ByVal MySUR As List(Of MOD_Surcharges.Surcharge), ByRef ST() As Stage, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByVal SCLLOAD As Double, ByRef DS As DesignSection, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
+    Public Sub DrawSurcharges(ByRef g As System.Drawing.Graphics, ByVal MySUR As List(Of MOD_Surcharges.Surcharge), ByRef ST() As Stage, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLLOAD As Double, ByRef DS As DesignSection, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
         Dim i As Integer
         ' Each surcharge is drawn in its own Try, so one failure does not stop the rest.
         ' Surcharges on the wall are not drawn here.
@@ -279,7 +279,7 @@ Partial Module MOD_DesignSection
         Next
 
     End Sub
-    Public Sub DrawSurfaceSurcharge(ByRef g As System.Drawing.Graphics, ByVal MySU As MOD_Surcharges.Surcharge, ByRef ST() As Stage, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByVal SCLload As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
+    Public Sub DrawSurfaceSurcharge(ByRef g As System.Drawing.Graphics, ByVal MySU As MOD_Surcharges.Surcharge, ByRef ST() As Stage, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLload As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
         Dim ScaleR As Double = SCLload
         Dim LineSize As Integer = 8
         Dim MyPen As New Pen(Color.DimGray)

@@ -9,7 +9,7 @@ Module MOD_DesignSection
         'Consequence factors
 
 
-        Public Sub Return_TempUserCode(ByRef i As Integer, ByRef SoilCodeIndex1 As Integer, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode)
+        Public Sub Return_TempUserCode(ByRef i As Integer, ByRef SoilCodeIndex1 As Integer, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
 
             tempUserCode.ResetCases(0)
             ' Slot 0 starts as case 0 of the first soil code. This stays in place when the stage

@@ -665,7 +665,7 @@ Partial Module MOD_DesignSection
         ''' Returns True when every point has exactly the same Y. There is no tolerance, so 1.0 and
         ''' 1.0000001 count as different. An array with one point, or none, counts as level.
         ''' </summary>
-        Function CheckSurfaceIsLevel(ByRef S() As Dpoint) As Boolean
+        Function CheckSurfaceIsLevel(ByRef S() As GraphDrawing2.DataPoint) As Boolean
 
             'Verify if the surface is level
             CheckSurfaceIsLevel = False

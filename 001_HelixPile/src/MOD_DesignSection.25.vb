@@ -62,7 +62,7 @@ Partial Module MOD_DesignSection
 
         Public DCP_Index As Integer = -1
 
-        Public Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef MyN As Integer, ByRef SP As Pile, ByRef MyDrawResults() As Boolean, ByRef MyG As GraphSetting,
+        Public Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef MyN As Integer, ByRef SP As Pile, ByRef MyDrawResults() As Boolean, ByRef MyG As GraphDrawing2.GraphSettings,
                                               ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef Width1 As Double, ByRef OffX As Double, ByRef RES As HelicalPileResults, ByRef OptShowAxisType As Integer)
             Dim ScaleM As Double, ScaleV As Double, ScaleD As Double, ScaleH As Double, OffsetX As Double
             ' The gap is 20 drawing units converted through MyG.ScaleX, so ScaleX 4 gives a Gap of
@@ -482,7 +482,7 @@ L0:
         ''' Gives the undrained strength at (X, Z) for stage MyN, starting from MySoil.c. With
         ''' UseTopOFlayerSu, that value is returned unchanged and no strength factor is applied.
         ''' </summary>
-        Public Function SoilSuAt_XYZ(ByVal MyN As Integer, ByVal X As Double, ByVal Z As Double, ByRef MyST As Stage, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode,
+        Public Function SoilSuAt_XYZ(ByVal MyN As Integer, ByVal X As Double, ByVal Z As Double, ByRef MyST As Stage, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                      ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef MySoil As Soil, ByRef DS As DesignSection) As Double
 
             Dim MyLayerIndex As Integer

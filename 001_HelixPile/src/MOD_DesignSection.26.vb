@@ -336,11 +336,11 @@ Partial Module MOD_DesignSection
             GenPileCapCircular = FF
         End Function
 
-        Public Sub AddPileCapFromCustomLine(ByRef tempLine As ModBorings.SurfaceLine)
+        Public Sub AddPileCapFromCustomLine(ByRef tempLine As SurfaceLineModule.SurfaceLine)
         End Sub
 
 
-        Public Function Return_EQx(ByRef MyN As Integer, ByRef tempUserCode As General_SoilCode) As Double
+        Public Function Return_EQx(ByRef MyN As Integer, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
             Dim Myfactor As Double
             ' Stages without earthquake loading return 0.
             If Not Stages(MyN).EQ_Use Then
@@ -356,7 +356,7 @@ Partial Module MOD_DesignSection
             End If
             Return_EQx = Stages(MyN).EQ_ax * Myfactor
         End Function
-        Public Function Return_EQy(ByRef MyN As Integer, ByRef tempUserCode As General_SoilCode) As Double
+        Public Function Return_EQy(ByRef MyN As Integer, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
             Dim Myfactor As Double
             If Not Stages(MyN).EQ_Use Then
                 Return_EQy = 0
@@ -369,7 +369,7 @@ Partial Module MOD_DesignSection
             End If
             Return_EQy = Stages(MyN).EQ_ay * Myfactor
         End Function
-        Public Function Return_EQz(ByRef MyN As Integer, ByRef tempUserCode As General_SoilCode) As Double
+        Public Function Return_EQz(ByRef MyN As Integer, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
             Dim Myfactor As Double
             If Not Stages(MyN).EQ_Use Then
                 Return_EQz = 0

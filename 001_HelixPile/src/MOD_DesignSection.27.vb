@@ -205,7 +205,7 @@ Partial Module MOD_DesignSection
             Return result
         End Function
 
-        Public Sub Draw(ByRef g As Graphics, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByVal SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font, ByRef MySP As Helical_Pile, ByRef OptShowTensionB As Boolean, ByRef OptCombineLatAxial As Boolean)
+        Public Sub Draw(ByRef g As Graphics, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font, ByRef MySP As Helical_Pile, ByRef OptShowTensionB As Boolean, ByRef OptCombineLatAxial As Boolean)
             Dim MyPen As New Pen(Color.DimGray)
             Dim MyBrush As New SolidBrush(Color.Orange)
             Dim i As Integer

@@ -1,7 +1,7 @@
 Imports System.Drawing.Drawing2D
 
 Partial Module MOD_DesignSection
-    Public Sub DrawSurcharge(ByRef g As Graphics, MySU As MOD_Surcharges.Surcharge, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, SCLLoad As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font, MyColor As Color)
+    Public Sub DrawSurcharge(ByRef g As Graphics, MySU As MOD_Surcharges.Surcharge, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, SCLLoad As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font, MyColor As Color)
         Dim i As Integer
         Dim x2 As Integer
         Dim y2 As Integer
@@ -140,7 +140,7 @@ Partial Module MOD_DesignSection
 
 
     End Sub
-    Public Sub DrawWallSurcharge(ByRef g As Graphics, ByRef MySU As MOD_Surcharges.Surcharge, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
+    Public Sub DrawWallSurcharge(ByRef g As Graphics, ByRef MySU As MOD_Surcharges.Surcharge, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
         Dim x2 As Integer
         Dim y2 As Integer
         Dim x1 As Integer
@@ -252,7 +252,7 @@ Partial Module MOD_DesignSection
 
 
     End Sub
-    Public Sub DrawLineLoads(ByRef g As Graphics, MyL As List(Of MOD_LineLoads.LineLoad), MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
+    Public Sub DrawLineLoads(ByRef g As Graphics, MyL As List(Of MOD_LineLoads.LineLoad), MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
         Dim i As Integer
 
         For i = 0 To MyL.Count - 1
@@ -265,7 +265,7 @@ Partial Module MOD_DesignSection
             End Try
         Next
     End Sub
-    Public Sub DrawLineLoad(ByRef g As Graphics, MyL As MOD_LineLoads.LineLoad, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
+    Public Sub DrawLineLoad(ByRef g As Graphics, MyL As MOD_LineLoads.LineLoad, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
         Dim x0 As Integer
         Dim y0 As Integer
         Dim SCLLOAD1 As Double = SCLLOAD
@@ -342,7 +342,7 @@ Partial Module MOD_DesignSection
     Public Sub DrawMyBorings(ByRef g As Graphics,
     ByRef MyWidth As Integer, ByRef MyHeight As Integer,
     MyB As List(Of MOD_BoringClass.Boring),
-    ByRef MyG As GraphSetting, MyI As ProjectInformation,
+    ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2,
     MyXo As Integer,
     MyYo As Integer, MyNst As Integer, ByRef DS As DesignSection, ByRef ShowTransparentB As Boolean, ByRef TransLevel As Integer, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef DrawOnSideB As Boolean, ByRef BoringIsDrawnOnRightB As Boolean, ByRef Soils As List(Of MODsoils.Soil))
         Dim NB As Integer = MyB.Count - 1
@@ -388,7 +388,7 @@ Partial Module MOD_DesignSection
         ' table-format call.
         BoringIsDrawnOnRightB = BoringIsDrawnOnRight
     End Sub
-    Public Sub DrawSurface(ByRef target As Object, ByRef MyG As GraphSetting, MyI As ProjectInformation, MyXo As Integer, MyYo As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyFont As Font)
+    Public Sub DrawSurface(ByRef target As Object, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyFont As Font)
         Dim i As Integer
         Dim MyPx() As Double
         Dim MyPz() As Double
@@ -409,7 +409,7 @@ Partial Module MOD_DesignSection
     ''' Fills the soil layers of one boring under each surface segment of the stage, down to BotEL,
     ''' in the soils' colours.
     ''' </summary>
-    Public Sub DrawLayers(ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyST As MOD_StageClass.Stage, ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, myXo As Integer, MyYo As Integer, ByRef MyBindex As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef DoNotDrawRightSideB As Boolean, ByRef BotEL As Double, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+    Public Sub DrawLayers(ByRef g As Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef MyST As MOD_StageClass.Stage, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, myXo As Integer, MyYo As Integer, ByRef MyBindex As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef DoNotDrawRightSideB As Boolean, ByRef BotEL As Double, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
         Dim i As Integer, ii As Integer
         Dim Ltot As Integer

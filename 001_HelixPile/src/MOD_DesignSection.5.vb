@@ -62,7 +62,7 @@ Partial Module MOD_DesignSection
     ''' </summary>
     Public Sub Draw_UserSoilCodeTableOnSide(ByRef g As Graphics,
                                         ByRef IncludeB As List(Of MultCodeUse),
-                                        ByRef SCODES As List(Of General_SoilCode), ByRef XoT As Integer, ByRef ZoT As Integer,
+                                        ByRef SCODES As List(Of SoilCodeDefaults.SoilCodeSet), ByRef XoT As Integer, ByRef ZoT As Integer,
                                         ByRef TableWidth As Integer, ByRef FontSizeT As Integer, ByVal MyFontTitle As Font, ByVal MyFontCells As Font,
                                        ByRef UseFillColorB As Boolean, ByRef MyFillColor As Color,
                                       ByRef DS As DesignSection)
@@ -92,7 +92,7 @@ Partial Module MOD_DesignSection
     ''' <summary>
     ''' Draw seismic accelerations and seismic method
     ''' </summary>
-    Public Sub Draw_SeismicAccel(ByRef g As Graphics, ByVal MyN As Integer, ByRef ST As Stage, ByVal MyG As GraphSetting, ByVal Xo As Double, ByVal Yo As Double, ByRef Xloc As Integer, ByRef MyFont As Font)
+    Public Sub Draw_SeismicAccel(ByRef g As Graphics, ByVal MyN As Integer, ByRef ST As Stage, ByVal MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yo As Double, ByRef Xloc As Integer, ByRef MyFont As Font)
         Dim s0 As String
         Dim s1 As String
         Dim MyBrushB As New SolidBrush(Color.Black)
@@ -142,7 +142,7 @@ Partial Module MOD_DesignSection
     ''' <summary>
     ''' Draw soil code safety factors
     ''' </summary>
-    Public Sub Draw_SoilCode(ByRef g As Graphics, ByVal MyN As Integer, ByRef ST As Stage, ByVal MyG As GraphSetting, ByVal Xo As Double, ByVal Yloc As Double, ByRef Xloc As Integer,
+    Public Sub Draw_SoilCode(ByRef g As Graphics, ByVal MyN As Integer, ByRef ST As Stage, ByVal MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yloc As Double, ByRef Xloc As Integer,
                              ByRef AllignFromRightB As Boolean, ByRef MyFont As Font)
         Dim s As String
         Dim MyBrushB As New SolidBrush(Color.Black)
@@ -180,10 +180,10 @@ Partial Module MOD_DesignSection
 
     End Sub 'Draw_SoilCode
 
-    Public Sub Draw_ClassicalAssumptions(ByRef g As Graphics, ByRef MyN As Integer, ByRef ST As Stage, ByRef MyG As GraphSetting, ByVal Xo As Double, ByVal Yloc As Double,
+    Public Sub Draw_ClassicalAssumptions(ByRef g As Graphics, ByRef MyN As Integer, ByRef ST As Stage, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yloc As Double,
                                  ByRef Xloc As Integer,
                                  ByRef GWT As GroundWaterStageData,
-                                  ByRef MyI As ProjectInformation,
+                                  ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                  ByRef DS As DesignSection,
                                  ByRef MyFont As Font)
         Dim s0 As String
@@ -353,7 +353,7 @@ Partial Module MOD_DesignSection
     ''' Fills S as a two-column table, with the label in S(0, i) and the value in S(1, i).
     ''' LangNumber 1 gives Italian text; any other value gives English.
     ''' </summary>
-    Public Sub Generate_AssumptionsQuickTable(ByRef S(,) As String, ByRef MyN As Integer, ByRef ST As Stage, ByRef GWT As GroundWaterStageData, ByRef MyI As ProjectInformation, ByRef DS As DesignSection, ByRef MyFont As Font)
+    Public Sub Generate_AssumptionsQuickTable(ByRef S(,) As String, ByRef MyN As Integer, ByRef ST As Stage, ByRef GWT As GroundWaterStageData, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection, ByRef MyFont As Font)
         Dim MyBrushB As New SolidBrush(Color.Black)
         Dim MyWIDTH As Integer
         Dim Xloc As Integer

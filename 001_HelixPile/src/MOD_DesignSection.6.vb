@@ -599,7 +599,7 @@ ContSTEPS:
     ''' ModMain.Show_XY on each call. Any exception, including LayerLines being Nothing, silently
     ''' stops drawing and leaves the remaining lines undrawn.
     ''' </summary>
-    Public Sub DrawCustomLayerLines(ByRef g As Graphics, ByRef DS As DesignSection, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFont As Font)
+    Public Sub DrawCustomLayerLines(ByRef g As Graphics, ByRef DS As DesignSection, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFont As Font)
 
         Try
 
@@ -623,7 +623,7 @@ ContSTEPS:
     ''' <summary>
     ''' Drawing errors are swallowed and nothing is reported to the caller.
     ''' </summary>
-    Public Sub DrawCustomSoilLayers(ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef MyN As Integer, ByRef DS As DesignSection, ByRef Xo As Double, ByRef Zo As Double, ByRef ShowTranLevelB As Boolean, ByRef TranLevel As Integer)
+    Public Sub DrawCustomSoilLayers(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByRef DS As DesignSection, ByRef Xo As Double, ByRef Zo As Double, ByRef ShowTranLevelB As Boolean, ByRef TranLevel As Integer)
         Dim MySLU As New SurfaceLine
         Try
 
@@ -639,7 +639,7 @@ ContSTEPS:
     ''' Pore-pressure lines are drawn dashed blue. A Nothing list draws nothing, and an exception
     ''' partway through skips the remaining lines.
     ''' </summary>
-    Public Sub DrawPorePressureLines(ByRef g As Graphics, ByRef DS As DesignSection, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFont As Font, ByRef MyN As Integer)
+    Public Sub DrawPorePressureLines(ByRef g As Graphics, ByRef DS As DesignSection, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFont As Font, ByRef MyN As Integer)
 
         If DS.PorePressureLines IsNot Nothing Then
             Try

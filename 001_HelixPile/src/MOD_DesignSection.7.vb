@@ -308,7 +308,7 @@ Partial Module MOD_DesignSection
     ''' returns the first point's Y, except an X exactly at the last point, which returns that
     ''' point's Y.
     ''' </summary>
-    Public Function SurfaceElevationAtX(ByVal MySL() As MODgraphs.Dpoint, ByVal MyX As Double) As Double
+    Public Function SurfaceElevationAtX(ByVal MySL() As GraphDrawing2.DataPoint, ByVal MyX As Double) As Double
         SurfaceElevationAtX = MySL(0).Y
         Dim iCrit, nt As Integer
 
@@ -628,7 +628,7 @@ Partial Module MOD_DesignSection
     End Sub
  
   
-    Public Sub DrawExcavate(ByRef g As Graphics, ByRef MyXP() As Double, ByRef MyYP() As Double, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByRef DS As DesignSection, ByRef MyPenColor As Color)
+    Public Sub DrawExcavate(ByRef g As Graphics, ByRef MyXP() As Double, ByRef MyYP() As Double, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection, ByRef MyPenColor As Color)
         Dim j, nn As Integer
         Dim myLINESsolid As New Pen(MyPenColor)
         myLINESsolid.Width = 1

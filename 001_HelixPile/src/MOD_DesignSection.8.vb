@@ -16,7 +16,7 @@ Partial Module MOD_DesignSection
     ''' ResultTransparency is read but never changed. No return value is assigned, so callers get
     ''' Nothing.
     ''' </summary>
-    Function ResetResultDataSeriesSettings(ByRef MyDS() As DataSeriesSettings, ByRef MyDR() As Boolean, ByRef ResultTransparency As Integer)
+    Function ResetResultDataSeriesSettings(ByRef MyDS() As GraphDrawing2.SeriesStyle, ByRef MyDR() As Boolean, ByRef ResultTransparency As Integer)
 
         Try
             ' If DesignSections is Nothing or empty, the exception is swallowed here. The series

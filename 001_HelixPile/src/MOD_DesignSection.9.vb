@@ -6,7 +6,7 @@ Partial Module MOD_DesignSection
     ''' upper bound of at least 34. Any exception is swallowed, so a short array keeps the titles
     ''' written before the failure. The function never sets a return value.
     ''' </summary>
-    Public Function ResetResultDataSeriesSettingsLanguage(ByRef MyDS() As MODgraphs.DataSeriesSettings, ByRef Lnumber As Integer)
+    Public Function ResetResultDataSeriesSettingsLanguage(ByRef MyDS() As GraphDrawing2.SeriesStyle, ByRef Lnumber As Integer)
         Try
             Dim i As Integer
             '1===================================================================
@@ -233,7 +233,7 @@ Partial Module MOD_DesignSection
 
         End Try
     End Function
-    Public Sub DrawDesignSectionResultLegend(ByRef g As System.Drawing.Graphics, ByRef MyG As MODgraphs.GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyWidth As Integer, ByRef DRB() As Boolean, ByRef MyDS() As MODgraphs.DataSeriesSettings, ByRef AllignToBottom As Boolean, ByRef MyFont As System.Drawing.Font, ByRef DoNotDrawOnRightB As Boolean, ByRef Xaddition As Integer, ByRef DS As DesignSection)
+    Public Sub DrawDesignSectionResultLegend(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyWidth As Integer, ByRef DRB() As Boolean, ByRef MyDS() As GraphDrawing2.SeriesStyle, ByRef AllignToBottom As Boolean, ByRef MyFont As System.Drawing.Font, ByRef DoNotDrawOnRightB As Boolean, ByRef Xaddition As Integer, ByRef DS As DesignSection)
         Dim DrawALegend As Boolean
         ' DRB2 starts all False, so only flags copied across below reach the legend. DRB needs an
         ' upper bound of at least 48, and the design section needs Stages(0) and Supports(0). If

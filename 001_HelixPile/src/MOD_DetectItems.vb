@@ -1,5 +1,5 @@
 Module MOD_DetectItems
-    Public Function DetectBorings(ByRef B() As Boring, ByRef GLXY As GraphSetting, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
+    Public Function DetectBorings(ByRef B() As Boring, ByRef GLXY As GraphDrawing2.GraphSettings, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
         Dim i As Integer
         Dim retval As Integer = -1
         For i = 1 To (Project3D.Borings.Count - 1)
@@ -12,7 +12,7 @@ Module MOD_DetectItems
         Next
         Return retval
     End Function
-    Public Function DetectSupport(ByRef DS As DesignSection, ByRef GLXY As GraphSetting, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
+    Public Function DetectSupport(ByRef DS As DesignSection, ByRef GLXY As GraphDrawing2.GraphSettings, ByRef Xcur As Double, ByRef Zcur As Double) As Integer
         Dim retval As Integer = -1
         Dim nMax As Integer = DS.Supports.Count - 1
         ' With no supports, -1 is returned before any scale is read.
@@ -291,7 +291,7 @@ Module MOD_DetectItems
         End If
         Return IsFound
     End Function
-    Public Function DetectPoint(ByRef X As Double, ByRef Y As Double, ByRef Xp As Double, ByRef Yp As Double, ByRef MyG As GraphSetting) As Boolean
+    Public Function DetectPoint(ByRef X As Double, ByRef Y As Double, ByRef Xp As Double, ByRef Yp As Double, ByRef MyG As GraphDrawing2.GraphSettings) As Boolean
         Dim dy As Double = 1
         dy = 6 / Math.Max(Math.Min(MyG.ScaleY, MyG.ScaleX), 1)
         Dim IsFound As Boolean = False

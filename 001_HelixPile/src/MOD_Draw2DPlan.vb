@@ -21,7 +21,7 @@ Module MOD_Draw2DPlan
     Public D3_ShowAllLevels As Boolean = False
     Public D3_ShowBlackWhite As Boolean = False
 
-    Public Sub DrawPlan(ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef MyN As Integer, ByRef F As List(Of Footing), ByRef ST As Stage, ByRef GWT As GroundWaterStageData, ByRef MySP() As Support, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByRef SCL As Double, ByRef MyI As ProjectInformation, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef DS As DesignSection, ByRef OptDrawBlackWhite As Boolean, ByVal OptDrawMesh As Boolean, ByRef MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
+    Public Sub DrawPlan(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyN As Integer, ByRef F As List(Of Footing), ByRef ST As Stage, ByRef GWT As GroundWaterStageData, ByRef MySP() As Support, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByRef SCL As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef DS As DesignSection, ByRef OptDrawBlackWhite As Boolean, ByVal OptDrawMesh As Boolean, ByRef MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
         Dim myXP As Double, myYP As Double
         Dim myColor As Color = Color.Empty
         Call Plan_Scales(MyG, Xc, Yc, SCLP, MyWidth, MyHeight)
@@ -67,7 +67,7 @@ Module MOD_Draw2DPlan
         End Try
 
     End Sub
-    Public Sub Plan_Scales(ByRef MyG As GraphSetting, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByRef MyWidth As Integer, ByRef MyHeight As Integer)
+    Public Sub Plan_Scales(ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByRef MyWidth As Integer, ByRef MyHeight As Integer)
         ' SCLP is pixels per plan unit and must be positive. The window is centred on (Xc, Yc);
         ' for example, 800 px at SCLP 20 with Xc 0 gives X from -20 to 20, a major grid of 4 and a
         ' minor grid of 2.
@@ -121,7 +121,7 @@ Module MOD_Draw2DPlan
             Next
         Next
     End Sub
-    Public Sub DrawPlan_Rect(ByRef g As Graphics, ByRef Width As Double, ByRef Height As Double, ByRef Xc As Double, ByRef Yc As Double, ByRef THETArad As Double, ByRef MyG As GraphSetting, ByVal Xo As Double, ByVal Yo As Double, ByRef MyPen As Pen, ByRef MyB As Brush)
+    Public Sub DrawPlan_Rect(ByRef g As Graphics, ByRef Width As Double, ByRef Height As Double, ByRef Xc As Double, ByRef Yc As Double, ByRef THETArad As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yo As Double, ByRef MyPen As Pen, ByRef MyB As Brush)
 
         Dim I As Integer
         Dim SCLX As Double
@@ -177,7 +177,7 @@ Module MOD_Draw2DPlan
     ''' Vertical screen positions come from ZP, which puts the circle between Zc and Zc + 2R. Yc
     ''' serves only as the rotation centre, and the rotated Y only decides draw order.
     ''' </summary>
-    Public Sub Draw_WheelSection(ByRef g As Graphics, ByRef Diameter As Double, ByRef Thick As Double, ByRef OpenDiam As Double, ByRef Xc As Double, ByRef Yc As Double, ByRef Zc As Double, ByRef THETArad As Double, ByRef MyG As GraphSetting, ByVal Xo As Double, ByVal Yo As Double, ByRef MyPen As Pen, ByRef MyB As Brush)
+    Public Sub Draw_WheelSection(ByRef g As Graphics, ByRef Diameter As Double, ByRef Thick As Double, ByRef OpenDiam As Double, ByRef Xc As Double, ByRef Yc As Double, ByRef Zc As Double, ByRef THETArad As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yo As Double, ByRef MyPen As Pen, ByRef MyB As Brush)
         Dim SCLX As Double, SCLY As Double
         Dim XPE1() As Double, YPE1() As Double 'End 1 (Upper Side)
         Dim XPE2() As Double, YPE2() As Double 'End 2 (Lower Side)
@@ -264,7 +264,7 @@ Module MOD_Draw2DPlan
     ''' Same geometry as DrawPlan_Rect, but it appends to the caller's path without drawing; the two
     ''' must stay in step. GRP must already exist.
     ''' </summary>
-    Public Sub PassDrawPlan_RectToGRP(ByRef GRP As Drawing2D.GraphicsPath, ByRef Width As Double, ByRef Height As Double, ByRef Xc As Double, ByRef Yc As Double, ByRef THETArad As Double, ByRef MyG As GraphSetting, ByVal Xo As Double, ByVal Yo As Double)
+    Public Sub PassDrawPlan_RectToGRP(ByRef GRP As Drawing2D.GraphicsPath, ByRef Width As Double, ByRef Height As Double, ByRef Xc As Double, ByRef Yc As Double, ByRef THETArad As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yo As Double)
 
         Dim I As Integer
         Dim SCLX As Double
@@ -306,7 +306,7 @@ Module MOD_Draw2DPlan
         Next
 
     End Sub
-    Public Sub PassDraw_WheelSectionToGRP(ByRef grp As Drawing2D.GraphicsPath, ByRef Diameter As Double, ByRef Thick As Double, ByRef OpenDiam As Double, ByRef Xc As Double, ByRef Yc As Double, ByRef Zc As Double, ByRef THETArad As Double, ByRef MyG As GraphSetting, ByVal Xo As Double, ByVal Yo As Double)
+    Public Sub PassDraw_WheelSectionToGRP(ByRef grp As Drawing2D.GraphicsPath, ByRef Diameter As Double, ByRef Thick As Double, ByRef OpenDiam As Double, ByRef Xc As Double, ByRef Yc As Double, ByRef Zc As Double, ByRef THETArad As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yo As Double)
         Dim SCLX As Double, SCLY As Double
         Dim XPE1() As Double, YPE1() As Double 'End 1 (Upper Side)
         Dim XPE2() As Double, YPE2() As Double 'End 2 (Lower Side)
@@ -421,7 +421,7 @@ Module MOD_Draw2DPlan
     ''' for nothing. An exception, such as DS.Footings being Nothing, just leaves the earlier result
     ''' in place.
     ''' </summary>
-    Public Sub DetectPlan_MouseDown(ByRef MyN As Integer, ByRef X As Double, ByRef Y As Double, ByRef myI As ProjectInformation, ByRef SEL_T As Integer, ByRef SEL_N As Integer, ByRef SEL_i As Integer, ByRef SEL_j As Integer, ByVal LaunchDialogs As Boolean, ByVal nSectionCur1 As Integer, ByRef DS As DesignSection, ByRef MouseCur As Point)
+    Public Sub DetectPlan_MouseDown(ByRef MyN As Integer, ByRef X As Double, ByRef Y As Double, ByRef myI As ProjectInfoHelper.ProjectInfo2, ByRef SEL_T As Integer, ByRef SEL_N As Integer, ByRef SEL_i As Integer, ByRef SEL_j As Integer, ByVal LaunchDialogs As Boolean, ByVal nSectionCur1 As Integer, ByRef DS As DesignSection, ByRef MouseCur As Point)
 
         SEL_T = -1
         Dim J As Integer, I As Integer
@@ -569,7 +569,7 @@ Module MOD_Draw2DPlan
     Public Function Lnodes3D(ByRef N1 As NODE, ByRef N2 As NODE) As Double
         Return Math.Sqrt((N2.X - N1.X) ^ 2 + (N2.Y - N1.Y) ^ 2 + (N2.Z - N1.Z) ^ 2)
     End Function
-    Public Sub Draw_ProjectPlan(ByRef g As Graphics, ByVal MyN As Integer, ByRef DS As DesignSection, ByRef F As List(Of Footing), ByRef MyI As ProjectInformation, ByRef MyG As GraphSetting, ByRef MyHeight As Integer, ByRef MyWidth As Integer, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByVal ShowLoads As Boolean, ByVal ShowName As Boolean, ByRef MyCurrentLevel As Integer, ByRef OptShowAll As Boolean, ByRef MyDrawResults() As Boolean, ByRef OptDrawBlackWhite As Boolean, ByRef OptShowStrutNames As Boolean, ByRef OptShowSections As Boolean, ByRef OptDrawMesh As Boolean, ByVal MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
+    Public Sub Draw_ProjectPlan(ByRef g As Graphics, ByVal MyN As Integer, ByRef DS As DesignSection, ByRef F As List(Of Footing), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyHeight As Integer, ByRef MyWidth As Integer, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef Xc As Double, ByRef Yc As Double, ByRef SCLP As Double, ByVal ShowLoads As Boolean, ByVal ShowName As Boolean, ByRef MyCurrentLevel As Integer, ByRef OptShowAll As Boolean, ByRef MyDrawResults() As Boolean, ByRef OptDrawBlackWhite As Boolean, ByRef OptShowStrutNames As Boolean, ByRef OptShowSections As Boolean, ByRef OptDrawMesh As Boolean, ByVal MySlabFEMresults As Integer, ByRef LAT_RES As Integer)
         Dim MyFontNodes As New Font("Verdana", 7)
         Dim MyFont As New Font("Verdana", 9)
         Dim MyFontL As New Font("Verdana", 11)
@@ -596,14 +596,14 @@ Module MOD_Draw2DPlan
         End Try
 
     End Sub
-    Public Sub DrawNodes3D(ByRef N() As NODE, ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer)
+    Public Sub DrawNodes3D(ByRef N() As NODE, ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXo As Integer, ByRef MyYo As Integer)
         If N Is Nothing Then Exit Sub
         Dim I As Integer
         For I = 0 To N.GetUpperBound(0)
             DrawNode3D(N(I), g, MyG, MyXo, MyYo)
         Next
     End Sub
-    Public Sub DrawNode3D(ByRef N As NODE, ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer)
+    Public Sub DrawNode3D(ByRef N As NODE, ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXo As Integer, ByRef MyYo As Integer)
 
         Dim XPc As Integer
         Dim YPc As Integer
@@ -625,7 +625,7 @@ Module MOD_Draw2DPlan
         g.DrawString(MyText, MyFontMedium, Brushes.Black, XPc, YPc)
 
     End Sub
-    Public Sub DrawPlan_Beam(ByRef g As Graphics, ByRef MyBM As SteelBeam, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByRef SCLP As Double, ByRef SCL As Double, ByRef NN1 As NODE, ByRef NN2 As NODE, ByRef BETA As Double, ByRef C_Off As Double, ByRef AutoC_off As Boolean, ByRef THETA1 As Double, ByRef THETA2 As Double, ByRef GRPD As Drawing2D.GraphicsPath, ByRef MyFillBrush As Brush)
+    Public Sub DrawPlan_Beam(ByRef g As Graphics, ByRef MyBM As SteelBeam, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLP As Double, ByRef SCL As Double, ByRef NN1 As NODE, ByRef NN2 As NODE, ByRef BETA As Double, ByRef C_Off As Double, ByRef AutoC_off As Boolean, ByRef THETA1 As Double, ByRef THETA2 As Double, ByRef GRPD As Drawing2D.GraphicsPath, ByRef MyFillBrush As Brush)
 
         Dim MyPenREF As New Pen(Color.DimGray)
         Dim I As Integer, XPI1 As Integer, YPI1 As Integer, XPI2 As Integer, YPI2 As Integer
@@ -756,7 +756,7 @@ Module MOD_Draw2DPlan
         GRPD.AddPath(GRP, False)
 
     End Sub
-    Public Sub DrawPlan_ConcreteBeam(ByRef g As Graphics, ByRef MyBM As ConcreteSection, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByRef SCLP As Double, ByRef SCL As Double, ByRef NN1 As NODE, ByRef NN2 As NODE, ByRef BETA As Double, ByRef C_off As Double, ByRef AutoC_Off As Boolean, ByRef THETA1 As Double, ByRef THETA2 As Double, ByRef MyGRP As Drawing2D.GraphicsPath, ByRef MyBR As Brush)
+    Public Sub DrawPlan_ConcreteBeam(ByRef g As Graphics, ByRef MyBM As ConcreteSection, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLP As Double, ByRef SCL As Double, ByRef NN1 As NODE, ByRef NN2 As NODE, ByRef BETA As Double, ByRef C_off As Double, ByRef AutoC_Off As Boolean, ByRef THETA1 As Double, ByRef THETA2 As Double, ByRef MyGRP As Drawing2D.GraphicsPath, ByRef MyBR As Brush)
 
         Dim MyPenREF As New Pen(Color.DimGray)
         Dim I As Integer, XPI1 As Integer, YPI1 As Integer, XPI2 As Integer, YPI2 As Integer
@@ -851,7 +851,7 @@ Module MOD_Draw2DPlan
         MyGRP.AddPath(GRP, False)
 
     End Sub
-    Public Sub DrawPlan_PerimeterSurface(ByRef g As Graphics, ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef MyColor As Color, ByRef MyOffset As Double)
+    Public Sub DrawPlan_PerimeterSurface(ByRef g As Graphics, ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef MyColor As Color, ByRef MyOffset As Double)
         Dim N As Integer
         N = PER.N1.GetUpperBound(0)
         Dim MyGRP As New Drawing2D.GraphicsPath
@@ -870,7 +870,7 @@ Module MOD_Draw2DPlan
     ''' GRP is always replaced by a new path, and the closing edge is added even for open
     ''' perimeters. On error, the path keeps only the edges built so far.
     ''' </summary>
-    Public Sub Perimeter3D_GenerateGraphicsPath(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef GRP As Drawing2D.GraphicsPath, ByRef MyOffset As Double)
+    Public Sub Perimeter3D_GenerateGraphicsPath(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef GRP As Drawing2D.GraphicsPath, ByRef MyOffset As Double)
         Dim i As Integer
         Dim nxy As Integer = PER.N1.GetUpperBound(0)
         Dim XP(nxy) As Double
@@ -1023,7 +1023,7 @@ Module MOD_Draw2DPlan
         End If
 L0:
     End Sub
-    Public Sub DrawPlan_Results(ByRef MyN As Integer, ByRef g As Graphics, ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef MyDrawResults() As Boolean, ByRef OptShowAll As Boolean, ByRef MyCurrentLevel As Integer)
+    Public Sub DrawPlan_Results(ByRef MyN As Integer, ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef MyDrawResults() As Boolean, ByRef OptShowAll As Boolean, ByRef MyCurrentLevel As Integer)
         Dim YY As Double = 0, DY As Double = -15
 
         If MyI.UnitSystem > 1 Then DY = -4
@@ -1060,7 +1060,7 @@ L0:
     ''' only supplies the seed point, and the box is built from perimeters 1 and up. All indices are
     ''' read from NODES regardless of IsVAR.
     ''' </summary>
-    Public Sub SetPlan_ZoomReasonableScale(ByRef MyG As GraphSetting, ByRef PER() As Perimeter3D, ByRef MyWidth As Double, ByRef MyHeight As Integer, ByRef MyXo As Integer, ByRef MyYo As Integer)
+    Public Sub SetPlan_ZoomReasonableScale(ByRef MyG As GraphDrawing2.GraphSettings, ByRef PER() As Perimeter3D, ByRef MyWidth As Double, ByRef MyHeight As Integer, ByRef MyXo As Integer, ByRef MyYo As Integer)
         Dim MyXmin As Double, MyYmin As Double, MyXmax As Double, MyYmax As Double
         Dim MyXcent As Double, MyYcent As Double, DELTA As Double
 
@@ -1230,7 +1230,7 @@ L0:
     ''' <summary>
     ''' Fewer than two nodes draws nothing. CloseFigure adds the return edge to the first node.
     ''' </summary>
-    Public Sub DrawClosedNodePathPlan(ByRef L As List(Of Node3D), ByRef g As Graphics, ByRef xo As Integer, ByRef yo As Integer, ByRef MyG As GraphSetting, ByRef MyPEN As Pen)
+    Public Sub DrawClosedNodePathPlan(ByRef L As List(Of Node3D), ByRef g As Graphics, ByRef xo As Integer, ByRef yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyPEN As Pen)
         Dim J As Integer
         If L.Count <= 1 Then Exit Sub
 

@@ -994,7 +994,7 @@ Module MOD_ExternalLoadImporter
         ''' mult is 0.001 and length mult is 1/12, so 12000 lb-in becomes 12000 × 0.001 × 1/12 = 1
         ''' before the unit-system converters apply.
         ''' </summary>
-        Public Shared Sub SetConversions(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef u As SAP2000v1.eUnits, ByRef MyI As ProjectInformation)
+        Public Shared Sub SetConversions(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef u As SAP2000v1.eUnits, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim s() As String = u.ToString.Split("_")
 
             ' Lsap is the source unit system passed to the converters: 1 for the lb, kip, in and
@@ -1436,7 +1436,7 @@ Module MOD_ExternalLoadImporter
             FileClose(FID)
             Return OutLst
         End Function
-        Public Shared Sub SetConversionsETABS(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef u As ETABSv1.eUnits, ByRef MyI As ProjectInformation)
+        Public Shared Sub SetConversionsETABS(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef u As ETABSv1.eUnits, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim s() As String = u.ToString.Split("_")
 
             Dim Lsap As Integer = 1 'unit system of the ETABS values
@@ -1471,7 +1471,7 @@ Module MOD_ExternalLoadImporter
         ''' String form used for tab files. The force unit must match a token exactly, ignoring
         ''' case, and length is read from the moment unit text.
         ''' </summary>
-        Public Shared Sub SetConversionsETABS(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef UnitsF As String, ByRef UnitsM As String, ByRef MyI As ProjectInformation)
+        Public Shared Sub SetConversionsETABS(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef UnitsF As String, ByRef UnitsM As String, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim Lsap As Integer = 1 'unit system of the ETABS values
             Dim mult As Double = 1.0
             Dim DimF As Double
@@ -1840,7 +1840,7 @@ Module MOD_ExternalLoadImporter
             Next
             Return JRD
         End Function
-        Public Shared Sub SetConversionsRobot(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef robotPrefs As IRobotProjectPreferences, ByRef MyI As ProjectInformation)
+        Public Shared Sub SetConversionsRobot(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef robotPrefs As IRobotProjectPreferences, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             convL = 1.0
             convF = 1.0 'N
             convM = 1.0 'Nm

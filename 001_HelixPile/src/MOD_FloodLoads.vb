@@ -13,7 +13,7 @@ Module MOD_FloodLoads
                                                              ByVal StandardFactor As Double,
                                                              ByVal AddToWavePressures As Boolean,
                                                              ByVal DoNotAmplifyFlowLoads As Boolean,
-                                                             ByRef MyXML As MyXML_Result,
+                                                             ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                              ByRef ShapeType As Integer,
                                                              ByRef StructureWidth As Double,
                                                              ByRef ClearDistanceBetweenElements As Double, ByRef FlowDirectionRAD As Double, ByRef LongDirectionToFlow As Boolean)
@@ -271,7 +271,7 @@ Module MOD_FloodLoads
                                                              ByVal StandardFactor As Double,
                                                              ByVal AddToWavePressures As Boolean,
                                                              ByVal DoNotAmplifyFlowLoads As Boolean,
-                                                             ByRef MyXML As MyXML_Result,
+                                                             ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                              ByRef Bstructure As Double, ByRef FlowDirectionRAD As Double, ByRef ClearDistance As Double, ByRef ReferenceAngleRAD As Double)
 
 
@@ -462,7 +462,7 @@ Module MOD_FloodLoads
             End If
         End Sub
 
-        Public Shared Function GetFloodVelocityMax(ByRef o As FloodAnalysisSettings, ByRef df As Double, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result) As Double
+        Public Shared Function GetFloodVelocityMax(ByRef o As FloodAnalysisSettings, ByRef df As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Select Case o.CalculationMode
                 ' Mode 1 runs the ASCE 7-22 coastal equation with cV 0.5. Mode 2 uses the stored
                 ' user velocity. Any other mode returns 0 with no report line, which makes every
@@ -475,7 +475,7 @@ Module MOD_FloodLoads
             End Select
         End Function
 
-        Public Shared Function FloodVelocityCoastal(ByRef MyI As ProjectInformation, ByRef CAT As Integer, ByRef df As Double, ByRef MyXML As MyXML_Result, Optional ByVal cV As Double = 0.5) As Double
+        Public Shared Function FloodVelocityCoastal(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef CAT As Integer, ByRef df As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, Optional ByVal cV As Double = 0.5) As Double
             'NOTE ASCE 7-22 EQ 5.3.4 save to Xml on bottom
             Dim g As Double = 32.2
             Dim VmaxLimit As Double = 10
@@ -499,7 +499,7 @@ Module MOD_FloodLoads
             Return V1
         End Function
 
-        Public Shared Function CvMax(ByRef CAT As Integer, ByRef MyXML As MyXML_Result) As Double
+        Public Shared Function CvMax(ByRef CAT As Integer, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             'ASCE 7-22 Table 5.3-2
             Select Case CAT
                 Case 0 : MyXML.Add_SimpleEqual("c", "v.max1", "1", " Category I Table 5.3-2") : Return 1.0
@@ -551,7 +551,7 @@ Module MOD_FloodLoads
             Return CMRI(o.RiskCategory, o.LocationType) * (o.SWEL100 - o.Zdatum) + o.DSLR
         End Function
 
-        Public Shared Function Ccx_DebrisDamningClosureRatio(ByRef ClearDistance As Double, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result) As Double
+        Public Shared Function Ccx_DebrisDamningClosureRatio(ByRef ClearDistance As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim LimitC1 As Double = 10.0
             Dim LimitC2 As Double = 30.0
             If MyI.UnitSystem > 1 Then
@@ -581,7 +581,7 @@ Module MOD_FloodLoads
             Return Cx
         End Function
 
-        Public Shared Function WaterDragPressure(ByRef MyI As ProjectInformation, ByRef v As Double, ByRef Cd As Double, ByRef gWater As Double, ByRef MyXML As MyXML_Result, ByRef EL As Double) As Double
+        Public Shared Function WaterDragPressure(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef v As Double, ByRef Cd As Double, ByRef gWater As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef EL As Double) As Double
             'ASCE 7-22 Section 5.4.3.1
             Dim a As Double = 1.0
             Dim p_unit As Double = 1.0
@@ -642,7 +642,7 @@ Module MOD_FloodLoads
             Return Find_VALinBetweenX(bd, 12, 1.25, 120, 2.0)
         End Function
 
-        Public Shared Function WaterDragForce(ByRef MyI As ProjectInformation, ByRef v As Double, ByRef Cd As Double, ByRef gWater As Double, ByRef B As Double, ByRef Df As Double) As Double
+        Public Shared Function WaterDragForce(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef v As Double, ByRef Cd As Double, ByRef gWater As Double, ByRef B As Double, ByRef Df As Double) As Double
 
             Dim a As Double = 1.0
             Dim p_unit As Double = 1.0
@@ -660,7 +660,7 @@ Module MOD_FloodLoads
         End Function
 
         Public Shared Sub AdjustVesselImpactLoad(ByRef FL As FloodAnalysisSettings, ByRef df As Double, ByRef Windex As Integer, ByRef DS As DesignSection, ByRef MyN As Integer,
-                                           ByRef DR_SIDE As Integer, ByRef MyXML As MyXML_Result)
+                                           ByRef DR_SIDE As Integer, ByRef MyXML As FormulaFormatting.FractionBuilder)
 
             If FL.DebrisImpactMode <> FloodAnalysisSettings.DebrisMode_None Then
                 For Each L As LineLoad In DS.LineLoads
@@ -677,7 +677,7 @@ Module MOD_FloodLoads
         ''' properties, mode 3 the stored user weight and stiffness. Any other mode returns 0 with
         ''' no report line.
         ''' </summary>
-        Public Shared Function DebrisImpactLoad(ByRef o As FloodAnalysisSettings, ByRef df As Double, ByRef myI As ProjectInformation, ByRef MyXML As MyXML_Result, ByRef BuildingWidth As Double, ByRef DistanceFromEdge As Boolean) As Double
+        Public Shared Function DebrisImpactLoad(ByRef o As FloodAnalysisSettings, ByRef df As Double, ByRef myI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef BuildingWidth As Double, ByRef DistanceFromEdge As Boolean) As Double
 
             Select Case o.DebrisImpactMode
                 Case 0
@@ -715,7 +715,7 @@ Module MOD_FloodLoads
             Return 0.0
         End Function
 
-        Public Shared Function DebrisImpactSmallVessel(ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result) As Double
+        Public Shared Function DebrisImpactSmallVessel(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             ' 0.8 × 57 = 45.6 kips before any metric conversion.
             Dim F As Double = 0.8 * 57 'force of 0.8 of 57 kips in kips ASCE 7-22 Eq. 5.4-19
             If MyI.UnitSystem > 1 Then F = F * DetermineUnitConvertorForce(1, MyI.UnitSystem)
@@ -723,7 +723,7 @@ Module MOD_FloodLoads
             Return F
         End Function
 
-        Public Shared Function DebrisImpactDetailedEQ(ByRef V As Double, ByRef mDebris As Double, ByRef Cr As Double, ByRef Cs As Double, ByRef Ke As Double, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result) As Double
+        Public Shared Function DebrisImpactDetailedEQ(ByRef V As Double, ByRef mDebris As Double, ByRef Cr As Double, ByRef Cs As Double, ByRef Ke As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             ' Example: v 10, Cr 1, Cs 1, Ke 4200, w 1 gives 0.8 × 10 × √4200 = 518.5.
             Dim F As Double = 0.8 * V * Cr * Cs * (Ke * mDebris) ^ 0.5
             MyXML.Add_SimpleEqual("C", "o", "0.8", " ")
@@ -731,7 +731,7 @@ Module MOD_FloodLoads
             Return F
         End Function
 
-        Public Shared Function Cr_DebrisDepthCoefficient(ByRef depthFlood As Double, ByRef MyI As ProjectInformation) As Double
+        Public Shared Function Cr_DebrisDepthCoefficient(ByRef depthFlood As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim d1 As Double = 5.0
             Dim d2 As Double = 1.0
             If MyI.UnitSystem > 1 Then d1 = 1.52 : d2 = 0.3 'ASCE 7-22 Chapter 5
@@ -742,7 +742,7 @@ Module MOD_FloodLoads
             Return Find_VALinBetweenX(depthFlood, d2, 0.0, d1, 1.0)
         End Function
 
-        Public Shared Function Cs_DebrisVelocityStagnationCoeff(ByRef B_buildingWidth As Double, ByRef distanceFromEdge As Double, ByRef MyI As ProjectInformation) As Double
+        Public Shared Function Cs_DebrisVelocityStagnationCoeff(ByRef B_buildingWidth As Double, ByRef distanceFromEdge As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim bdist As Double = 0.2 * B_buildingWidth
             Dim tempDistance As Double = 10.0 'ASCE 7-22 Chapter 5
             If MyI.UnitSystem > 1 Then tempDistance = 3.048
@@ -752,7 +752,7 @@ Module MOD_FloodLoads
             If distanceFromEdge <= tempDistance Then Return 1.0 Else Return 0.5
         End Function
 
-        Public Shared Sub SetTypicalMinimumDebrisProperties(ByRef Wdebris As Double, ByRef Ke As Double, ByRef TYPE_DEBRIS As Integer, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result)
+        Public Shared Sub SetTypicalMinimumDebrisProperties(ByRef Wdebris As Double, ByRef Ke As Double, ByRef TYPE_DEBRIS As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder)
             Dim SELECTTYPE As String = "load type not defined"
             Dim W As Double
             Dim K As Double

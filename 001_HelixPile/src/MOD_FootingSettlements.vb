@@ -243,7 +243,7 @@ Module MOD_FootingSettlements
         ''' load set and Pult the ultimate one.
         ''' </summary>
         Public Function SettlementFromLoadList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As MOD_BoringClass.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef P As List(Of SimplePointLoad), ByRef BottomEL As Double,
-                                               ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef Pult As List(Of SimplePointLoad), ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, OptConsiderBelowInf As Boolean,
+                                               ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef Pult As List(Of SimplePointLoad), ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, OptConsiderBelowInf As Boolean,
                                                 ByRef Zfoot As Double, ByRef Bwidth As Double, ByRef qBearing As Double, OptCorrectionModeEXP As Integer, ByRef qBearRatio As Double) As Double
             'initialize the MySC with the soil column elements
             Dim OptOnlyPosQincrement As Boolean = True 'flag to indicate that only positive stress increments are considered in the model. false would add up both unloading and loading increments
@@ -339,7 +339,7 @@ Module MOD_FootingSettlements
         ''' stress routines give zero vertical increase to elements at or above the loads.
         ''' </summary>
         Public Function SetListOfSoilsColElements(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As MOD_BoringClass.Boring, ByRef bottomEL As Double,
-                                               ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As MOD_SoilCodes.General_SoilCode) As List(Of SimpleSoilCol)
+                                               ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As List(Of SimpleSoilCol)
             'Start from the footing bottom and write all the soil column elements
             Dim val As New List(Of SimpleSoilCol)
             Dim Zmax As Double
@@ -358,7 +358,7 @@ Module MOD_FootingSettlements
             Return val
         End Function
         Private Sub AddSoilColElementsToList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of MODsoils.Soil), ByRef val As List(Of SimpleSoilCol), ByRef EL1 As Double, ByRef EL2 As Double, ByRef iL As Integer,
-                                             ByRef B As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode)
+                                             ByRef B As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             Dim H As Double = EL1 - EL2
             If H > 0 Then
                 ' Integer conversion rounds, and DELTAZ must be positive. Example: H 5 and DELTAZ
@@ -708,7 +708,7 @@ Module MOD_FootingSettlements
         ''' Compression of one element under the vertical increment DQZ. Tension returns 0; stresses
         ''' within the past maximum use Eur; stresses beyond it use E or the hyperbolic model.
         ''' </summary>
-        Public Function ElementSettlement(ByRef c As SimpleSoilCol, ByRef DQZ As Double, ByRef MyI As ProjectInformation, ByRef MySL As MODsoils.Soil,
+        Public Function ElementSettlement(ByRef c As SimpleSoilCol, ByRef DQZ As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySL As MODsoils.Soil,
                                           ByRef OptUseBearingLim As Boolean, ByRef OptExpAdjustMethod As Integer, ByRef qRatio As Double, ByRef Soils As List(Of MODsoils.Soil)) As Double
             Dim SigSum As Double = c.sv + DQZ
             If SigSum < 0 Then
@@ -788,7 +788,7 @@ Module MOD_FootingSettlements
         ''' A zero or negative modulus gives no settlement rather than a division by zero. Example:
         ''' q 50, DL 0.5, E 5000 gives 0.005 times ConvLD.
         ''' </summary>
-        Public Function DeltaElastic(ByRef c As SimpleSoilCol, ByRef E As Double, ByRef q As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function DeltaElastic(ByRef c As SimpleSoilCol, ByRef E As Double, ByRef q As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             If E > 0 Then
                 Return q * c.DL / E * MyI.ConvLD
             Else
@@ -848,7 +848,7 @@ Module MOD_FootingSettlements
                 c.q = rCirc2
             End If
         End Sub
-        Public Function FindFailurePt(ByRef c As SimpleSoilCol, ByRef UseABS As Boolean) As Dpoint
+        Public Function FindFailurePt(ByRef c As SimpleSoilCol, ByRef UseABS As Boolean) As GraphDrawing2.DataPoint
             'get the mohr circle and find the YY of the failure plane conditions
             'First find the slope
             'y=m(x-x0)+y0
@@ -954,7 +954,7 @@ Module MOD_FootingSettlements
         Public q As Double
         Public mqX As Double
         Public mqY As Double
-        Public ptf As Dpoint
+        Public ptf As GraphDrawing2.DataPoint
         Public PHIrad As Double
         Public c As Double
         Public v As Double

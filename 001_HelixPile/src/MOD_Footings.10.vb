@@ -202,7 +202,7 @@ Partial Module MOD_Footings
                 Piles(i).ResetDetailedSection()
             Next
         End Sub
-        Public Sub DrawSideViewPiles(ByRef g As Graphics, ByRef MyG As GraphSetting, ByVal MyN As Integer, ByVal Xo As Double, ByVal Yo As Double, ByRef MyI As ProjectInformation, ByRef NHsections As List(Of Object), ByRef HA() As Helical_Anchor, ByVal ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font, ByRef ResultOpt As Integer, ByRef OptConsiderYlims As Boolean, ByRef y1min As Double, ByRef y1Max As Double, ByVal ShowPileNames As Boolean)
+        Public Sub DrawSideViewPiles(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Double, ByVal Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef NHsections As List(Of Object), ByRef HA() As Helical_Anchor, ByVal ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font, ByRef ResultOpt As Integer, ByRef OptConsiderYlims As Boolean, ByRef y1min As Double, ByRef y1Max As Double, ByVal ShowPileNames As Boolean)
             Dim i As Integer
             If OptConsiderYlims Then
                 For i = 0 To Piles.Count - 1

@@ -104,7 +104,7 @@ Partial Module MOD_Footings
         End Function
 
 
-        Public Sub GenerateDetectionPathSideView(ByRef DSindex As Integer, ByRef yView As Double, ByRef MyG As GraphSetting, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyViewInfo As ProjectInformation, ByRef DS As DesignSection, ByRef SCLLoad As Double)
+        Public Sub GenerateDetectionPathSideView(ByRef DSindex As Integer, ByRef yView As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyViewInfo As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection, ByRef SCLLoad As Double)
 
             'Helix/Pile/Anchor detectin path side view
 
@@ -168,7 +168,7 @@ Partial Module MOD_Footings
 
         End Sub
 
-        Public Sub GenerateDetectionPathTopView(ByRef DSindex As Integer, ByRef MyG As GraphSetting, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyViewInfo As ProjectInformation, ByRef DS As DesignSection, ByRef SCLLoad As Double)
+        Public Sub GenerateDetectionPathTopView(ByRef DSindex As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyViewInfo As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection, ByRef SCLLoad As Double)
 
 
             'Helix/Pile/Anchor detectin path plan view
@@ -317,7 +317,7 @@ Partial Module MOD_Footings
             Return "Not defined"
         End Function
 
-        Public Function GeneratePileInputTable(ByRef MyI As ProjectInformation) As String(,)
+        Public Function GeneratePileInputTable(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
 
             Dim numberofColumns As Integer = Piles.Count
             ' There are 8 rows. Columns 0 and 1 are headers, followed by one column per pile; for
@@ -506,7 +506,7 @@ Partial Module MOD_Footings
 
         End Sub
 
-        Public Function GenerateSingleLoadSummary(ByRef MyI As ProjectInformation) As String(,)
+        Public Function GenerateSingleLoadSummary(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
 
             ' IsActive's upper bound gives columns 0 to ub+2. For example, IsActive(0 To 4) fills
             ' stage columns 2 to 6, and stages are labelled from 0.
@@ -568,7 +568,7 @@ Partial Module MOD_Footings
 
         End Function
 
-        Public Function GeneratePileStageSummary(ByRef MyN As Integer, ByRef MyI As ProjectInformation) As String(,)
+        Public Function GeneratePileStageSummary(ByRef MyN As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
 
             ' numberofColumns is the last pile index. Empty Piles returns Nothing. The table has 2
             ' header columns plus one per pile.
@@ -635,7 +635,7 @@ Partial Module MOD_Footings
         End Function
 
 
-        Public Function GeneratePileStageGroupFactorSummary(ByRef MyN As Integer, ByRef MyI As ProjectInformation) As String(,)
+        Public Function GeneratePileStageGroupFactorSummary(ByRef MyN As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
 
             Dim numberofColumns As Integer = Me.Piles.Count - 1
 

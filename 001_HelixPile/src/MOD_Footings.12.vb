@@ -11,7 +11,7 @@ Partial Module MOD_Footings
         ''' Returns an 11-column array of footing critical figures, one row per pile
         ''' the first two rows hold the headers and the units
         ''' </summary>
-        Public Function GeneratePileCriticalSummary(ByRef MyI As MODprojectInfo.ProjectInformation) As String(,)
+        Public Function GeneratePileCriticalSummary(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
             Dim last As Integer
             last = Piles.Count - 1
             ' A footing with no piles returns Nothing, not a header-only table.
@@ -92,7 +92,7 @@ Partial Module MOD_Footings
             Return Yset
         End Function
 
-        Public Sub GenerateFromPath(ByRef tempLine As ModBorings.SurfaceLine, Optional ByVal Xloc As Double = 0, Optional ByVal Yloc As Double = 0)
+        Public Sub GenerateFromPath(ByRef tempLine As SurfaceLineModule.SurfaceLine, Optional ByVal Xloc As Double = 0, Optional ByVal Yloc As Double = 0)
             If Not tempLine Is Nothing Then
                 ' Paths with fewer than three points are ignored, which leaves the previous
                 ' perimeter and shape unchanged.
@@ -308,7 +308,7 @@ Partial Module MOD_Footings
         ''' <summary>
         ''' Set enclosing perimeter with respect to piles. used to generate forms
         ''' </summary>
-        Public Function SetEnclosingPerimeter(ByRef FT As MOD_Footings.Footing) As List(Of MODgraphs.Dpoint)
+        Public Function SetEnclosingPerimeter(ByRef FT As MOD_Footings.Footing) As List(Of GraphDrawing2.DataPoint)
 
             Dim res As List(Of MODgraphs.Dpoint)
             Dim Points As List(Of MODgraphs.Dpoint)

@@ -64,7 +64,7 @@ Partial Module MOD_Footings
         ''' Result codes 3 to 8 select settlement, shear XX, shear YY, moment XX, moment YY and base
         ''' pressure. Any other code draws nothing.
         ''' </summary>
-        Public Sub DrawCapResults2Dsection(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphSetting, ByRef ShowMinMaxB As Boolean, ByRef MySlabFEMresults As Integer, ByRef SCL As Double, ByRef yDrawPixel As Integer)
+        Public Sub DrawCapResults2Dsection(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByRef ShowMinMaxB As Boolean, ByRef MySlabFEMresults As Integer, ByRef SCL As Double, ByRef yDrawPixel As Integer)
 
             Select Case MySlabFEMresults
 
@@ -91,7 +91,7 @@ Partial Module MOD_Footings
         ''' Draws the XX moment along the horizontal line at yAVE, over each stretch of that line
         ''' that lies inside the cap outline.
         ''' </summary>
-        Public Sub DrawCapMomentXX(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphSetting, ByRef SCL As Double, ByRef yDrawPixel As Integer, ByRef myfillbrush As Brush, ByRef MyPen As Pen, ByRef ShowMinMaxB As Boolean)
+        Public Sub DrawCapMomentXX(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCL As Double, ByRef yDrawPixel As Integer, ByRef myfillbrush As Brush, ByRef MyPen As Pen, ByRef ShowMinMaxB As Boolean)
 
             Dim xINTERSECT As List(Of Double) = New List(Of Double)
             xINTERSECT = ReturnListOfIntersectsAtY(yAVE)
@@ -136,7 +136,7 @@ Partial Module MOD_Footings
             Next
 
         End Sub
-        Public Sub DrawCapMomentYY(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphSetting, ByRef SCL As Double, ByRef yDrawPixel As Integer, ByRef myfillbrush As Brush, ByRef MyPen As Pen, ByRef ShowMinMaxB As Boolean)
+        Public Sub DrawCapMomentYY(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCL As Double, ByRef yDrawPixel As Integer, ByRef myfillbrush As Brush, ByRef MyPen As Pen, ByRef ShowMinMaxB As Boolean)
 
             Dim xINTERSECT As List(Of Double) = New List(Of Double)
             xINTERSECT = ReturnListOfIntersectsAtY(yAVE)
@@ -173,7 +173,7 @@ Partial Module MOD_Footings
             Next
 
         End Sub
-        Public Sub DrawCapSettlement(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphSetting, ByRef SCL As Double, ByRef yDrawPixel As Integer, ByRef myfillbrush As Brush, ByRef MyPen As Pen, ByRef ShowMinMaxB As Boolean)
+        Public Sub DrawCapSettlement(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCL As Double, ByRef yDrawPixel As Integer, ByRef myfillbrush As Brush, ByRef MyPen As Pen, ByRef ShowMinMaxB As Boolean)
 
             Dim xINTERSECT As List(Of Double) = New List(Of Double)
             xINTERSECT = Me.ReturnListOfIntersectsAtY(yAVE)
@@ -213,7 +213,7 @@ Partial Module MOD_Footings
             Next
 
         End Sub
-        Public Sub DrawCapShearXX(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphSetting, ByRef SCL As Double, ByRef yDrawPixel As Integer, ByRef myfillbrush As Brush, ByRef MyPen As Pen, ByRef ShowMinMaxB As Boolean)
+        Public Sub DrawCapShearXX(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCL As Double, ByRef yDrawPixel As Integer, ByRef myfillbrush As Brush, ByRef MyPen As Pen, ByRef ShowMinMaxB As Boolean)
 
             Dim xINTERSECT As List(Of Double) = New List(Of Double)
             xINTERSECT = ReturnListOfIntersectsAtY(yAVE)
@@ -250,7 +250,7 @@ Partial Module MOD_Footings
 
 
         End Sub
-        Public Sub DrawCapShearYY(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphSetting, ByRef SCL As Double, ByRef yDrawPixel As Integer, ByRef myfillbrush As Brush, ByRef MyPen As Pen, ByRef ShowMinMaxB As Boolean)
+        Public Sub DrawCapShearYY(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCL As Double, ByRef yDrawPixel As Integer, ByRef myfillbrush As Brush, ByRef MyPen As Pen, ByRef ShowMinMaxB As Boolean)
 
             Dim xINTERSECT As List(Of Double) = New List(Of Double)
             xINTERSECT = ReturnListOfIntersectsAtY(yAVE)
@@ -286,7 +286,7 @@ Partial Module MOD_Footings
             Next
 
         End Sub
-        Public Sub DrawCapBasePressures(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphSetting, ByRef SCL As Double, ByRef yDrawPixel As Integer, ByRef myfillbrush As Brush, ByRef MyPen As Pen, ByRef ShowMinMaxB As Boolean)
+        Public Sub DrawCapBasePressures(ByRef MyN As Integer, ByRef yAVE As Double, ByRef g As Graphics, ByRef Xo As Double, ByRef Yo As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCL As Double, ByRef yDrawPixel As Integer, ByRef myfillbrush As Brush, ByRef MyPen As Pen, ByRef ShowMinMaxB As Boolean)
 
             Dim xINTERSECT As List(Of Double) = New List(Of Double)
             xINTERSECT = ReturnListOfIntersectsAtY(yAVE)
@@ -325,7 +325,7 @@ Partial Module MOD_Footings
         ''' at the last x, back along the baseline to the first x, and closed. Values are plotted
         ''' upward from yPixel at SCLDraw pixels per unit, shifted by Offset * LScale.
         ''' </summary>
-        Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef yPixel As Integer, ByRef x1 As List(Of Double), ByRef valI As List(Of Double), MyG As GraphSetting, SCLDraw As Double, Xo As Double, Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, MyUnit As String, ByRef Show_MinMaxB As Boolean, ByRef iRound As Integer)
+        Shared Sub Draw_Along_Points(ByRef g As Graphics, ByRef yPixel As Integer, ByRef x1 As List(Of Double), ByRef valI As List(Of Double), MyG As GraphDrawing2.GraphSettings, SCLDraw As Double, Xo As Double, Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, MyUnit As String, ByRef Show_MinMaxB As Boolean, ByRef iRound As Integer)
 
             Dim myfont As Font = New Font("Arial", 8, FontStyle.Regular)
             Dim MybrushPold As SolidBrush = New SolidBrush(Color.Black), MybrushNeg As SolidBrush = New SolidBrush(Color.Black)

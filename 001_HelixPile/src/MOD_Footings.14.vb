@@ -4,7 +4,7 @@ Partial Module MOD_Footings
 
     Partial Public Class FootingPile
 
-        Public Sub DrawSide(ByRef g As Graphics, ByRef MyG As GraphSetting, ByVal MyN As Integer, ByVal Xo As Double, Yo As Double, ByRef MyI As ProjectInformation, ByRef NHsections As List(Of Object), ByRef HA() As Helical_Anchor, ByVal ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font, ByRef ResultOpt As Integer, Optional FootingTHETA As Double = 0, Optional DrawNameAtBottom As Boolean = False)
+        Public Sub DrawSide(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Double, Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef NHsections As List(Of Object), ByRef HA() As Helical_Anchor, ByVal ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font, ByRef ResultOpt As Integer, Optional FootingTHETA As Double = 0, Optional DrawNameAtBottom As Boolean = False)
             Dim W As Boolean
             ' Any exception stops drawing this pile without reporting an error.
             Try
@@ -126,11 +126,11 @@ Partial Module MOD_Footings
             End With
         End Sub
 
-        Public Sub DrawPlanShearReaction(ByRef g As Graphics, ByRef MyG As GraphSetting, ByVal MyN As Integer, ByVal Xo As Double, Yo As Double, ByRef MyI As ProjectInformation, Optional FootingTHETA As Double = 0)
+        Public Sub DrawPlanShearReaction(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Double, Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional FootingTHETA As Double = 0)
             Dim MyPF As PileResults3D = MyPile.MyRes.StressPoints(MyN).PYpileRES3D(0)
 
         End Sub
-        Public Function ReturnHeaderPlateCoordinatePath(ByRef MyI As ProjectInformation, IsCompression As Boolean, ByRef THETAfootDEG As Double) As List(Of Node3D)
+        Public Function ReturnHeaderPlateCoordinatePath(ByRef MyI As ProjectInfoHelper.ProjectInfo2, IsCompression As Boolean, ByRef THETAfootDEG As Double) As List(Of Node3D)
 
             Dim NewPath As New List(Of Node3D)
             ' This is the half width. PlateB 12 with ConvDX 1 puts each edge 6 from the centre.

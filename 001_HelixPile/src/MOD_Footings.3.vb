@@ -10,7 +10,7 @@ Partial Module MOD_Footings
         ''' MyG.Ymax because screen Y grows downward. Example: Xmin = 0, Ymax = 10, SCLP = 20, MyXo
         ''' = 50, MyYo = 30 puts point (2, 3) at (90, 170). y1 needs at least as many points as x1.
         ''' </summary>
-        Public Shared Function CreateClosedGraphicsPathFromXYarray(ByRef x1() As Double, ByRef y1() As Double, ByRef MyG As MODgraphs.GraphSetting,
+        Public Shared Function CreateClosedGraphicsPathFromXYarray(ByRef x1() As Double, ByRef y1() As Double, ByRef MyG As GraphDrawing2.GraphSettings,
                                                             ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double) As System.Drawing.Drawing2D.GraphicsPath
             Dim myPath As New System.Drawing.Drawing2D.GraphicsPath
             Dim Xp(x1.GetUpperBound(0)) As Integer
@@ -35,12 +35,12 @@ Partial Module MOD_Footings
         End Function
 
 
-        Public Sub DrawAreaLoads(ByRef g As Graphics, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As MODgraphs.GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double)
+        Public Sub DrawAreaLoads(ByRef g As Graphics, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double)
             For Each MyL As MOD_AreaLoad.AreaLoad In Me.MyAreaLoads
                 DrawAreaLoadFooting(g, MyL, Color.OrangeRed, MyN, MyG, MyXo, MyYo, SCLP)
             Next
         End Sub
-        Public Sub DrawAreaLoadFooting(ByRef g As Graphics, ByRef L As MOD_AreaLoad.AreaLoad, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As MODgraphs.GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double)
+        Public Sub DrawAreaLoadFooting(ByRef g As Graphics, ByRef L As MOD_AreaLoad.AreaLoad, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double)
             ' Any exception ends drawing of this load only. The caller's loop carries on with the
             ' next load.
             Try
@@ -67,12 +67,12 @@ Partial Module MOD_Footings
             End Try
         End Sub
 
-        Public Sub DrawLinearLoads(ByRef g As Graphics, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As MODgraphs.GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double)
+        Public Sub DrawLinearLoads(ByRef g As Graphics, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double)
             For Each MyL As MOD_LineLoading.LinearLoad In Me.MyLinearLoads
                 DrawLinearLoadFooting(g, MyL, Fcolor, MyN, MyG, MyXo, MyYo, SCLP)
             Next
         End Sub
-        Public Sub DrawLinearLoadFooting(ByRef g As Graphics, ByRef L As MOD_LineLoading.LinearLoad, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As MODgraphs.GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double)
+        Public Sub DrawLinearLoadFooting(ByRef g As Graphics, ByRef L As LinearLoadModule.LinearLoad, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double)
             Try
                 If L.IsActive(MyN) = False Then Exit Sub
 
@@ -126,7 +126,7 @@ Partial Module MOD_Footings
 
 
 
-        Public Sub DrawMesh(ByRef g As Graphics, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As MODgraphs.GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MySlabFEMResults As Integer)
+        Public Sub DrawMesh(ByRef g As Graphics, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySlabFEMResults As Integer)
             If Me.CapMeshResults Is Nothing Then Exit Sub
             Dim MyZ = Math.Min(MyN, Me.IsActive.GetUpperBound(0))
             Dim MyBrush As New SolidBrush(Fcolor)
@@ -222,7 +222,7 @@ Partial Module MOD_Footings
         ''' Reads results from the pile group indexed by this footing's id, so id must be a valid
         ''' index in DS.systematicFEMmodel.pilegroups.
         ''' </summary>
-        Public Sub DrawMeshFEM(ByRef g As Graphics, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As MODgraphs.GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySlabFEMResults As Integer)
+        Public Sub DrawMeshFEM(ByRef g As Graphics, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double, ByRef ShowLoads As Boolean, ByRef ShowName As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySlabFEMResults As Integer)
 
             Dim MyZ = Math.Min(MyN, Me.IsActive.GetUpperBound(0))
             Dim MyBrush As New SolidBrush(Fcolor)
@@ -374,7 +374,7 @@ Partial Module MOD_Footings
             End Try
         End Sub
 
-        Public Sub DrawFullAreaLoads(ByRef g As Graphics, ByRef MyN As Integer, ByRef Xo As Integer, ByVal Yo As Integer, ByRef MyG As MODgraphs.GraphSetting, ByVal MyI As MODprojectInfo.ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As System.Drawing.Font, ByRef DS As MOD_DesignSection.DesignSection, ByVal OptShowFactored As Boolean, ByRef y1Max As Double, ByRef y1Min As Double)
+        Public Sub DrawFullAreaLoads(ByRef g As Graphics, ByRef MyN As Integer, ByRef Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As System.Drawing.Font, ByRef DS As MOD_DesignSection.DesignSection, ByVal OptShowFactored As Boolean, ByRef y1Max As Double, ByRef y1Min As Double)
             If Me.MyAreaLoads.Count = 0 Then Exit Sub
             Dim x1 As New List(Of Double)
             Dim x2 As Double

@@ -14,7 +14,7 @@ Partial Module MOD_Footings
         ''' each end, joins the tails and the bases, and adds intermediate arrows. ForceS (SCLLoad)
         ''' is pixels per load unit.
         ''' </summary>
-        Public Sub DrawFullAreaLoadSide(ByRef g As System.Drawing.Graphics, ByRef q As Double, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, SCLLoad As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As System.Drawing.Font, MyC As System.Drawing.Color, ByRef x1 As Double, ByRef x2 As Double, ByRef z1 As Double, ByRef IsActiveB As Boolean)
+        Public Sub DrawFullAreaLoadSide(ByRef g As System.Drawing.Graphics, ByRef q As Double, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, SCLLoad As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As System.Drawing.Font, MyC As System.Drawing.Color, ByRef x1 As Double, ByRef x2 As Double, ByRef z1 As Double, ByRef IsActiveB As Boolean)
             Dim i1 As Integer
 
             Dim i2 As Integer
@@ -211,7 +211,7 @@ Partial Module MOD_Footings
         ''' Each pile needs StressPoints(MyN), and each restrained spring needs Rx, Ry and Rz at
         ''' MyN.
         ''' </summary>
-        Public Sub DrawAllPlanReactions(ByRef g As System.Drawing.Graphics, MyN As Integer, ByRef MyG As GraphSetting, Xo As Double, Yo As Double, ByRef LAT_RES As Integer, ByRef MyPEN As Pen, ByRef SCLLOAD As Double, ByRef MyI As ProjectInformation, OptShowLocalReactions As Boolean)
+        Public Sub DrawAllPlanReactions(ByRef g As System.Drawing.Graphics, MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, Xo As Double, Yo As Double, ByRef LAT_RES As Integer, ByRef MyPEN As Pen, ByRef SCLLOAD As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, OptShowLocalReactions As Boolean)
             For Each FP In Piles
                 MOD_DrawHelicalPileResults.DrawHelicalPileResults.DrawShearsOnPlan(g, MyN, FP.MyPile.MyRes.StressPoints(MyN), MyG, Xo, Yo, FP, LAT_RES, MyPEN, SCLLOAD, MyI, OptShowLocalReactions)
             Next
@@ -248,13 +248,13 @@ Partial Module MOD_Footings
 
         End Function
 
-        Public Sub DrawSlabStipsBasic(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphSetting, ByVal Xo As Integer, ByRef Yo As Integer)
+        Public Sub DrawSlabStipsBasic(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Integer, ByRef Yo As Integer)
             For Each SlStr In SlabStrips
                 DrawSlabStrip(SlStr, g, MyG, Xo, Yo, Pens.Red)
             Next
         End Sub
 
-        Public Sub DrawSlabStrip(ByRef o As SlabStrip, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphSetting, ByVal Xo As Integer, ByRef Yo As Integer, ByRef MyPen As Pen)
+        Public Sub DrawSlabStrip(ByRef o As SlabStrip, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Integer, ByRef Yo As Integer, ByRef MyPen As Pen)
             Dim Xl As Double
             Xl = Node_DistancePlan(o.N1global, o.N2global)
 
@@ -312,7 +312,7 @@ Partial Module MOD_Footings
                 SlabStrips(i).RegenerateSegmentPositions(x, y, THETA)
             Next
         End Sub
-        Public Sub DrawSlabStripResults(ByRef MyN As Integer, ByRef ResToView As Integer, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DS As DesignSection)
+        Public Sub DrawSlabStripResults(ByRef MyN As Integer, ByRef ResToView As Integer, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DS As DesignSection)
 
             Dim blfIND_Others As Double = 0.1
 
@@ -357,7 +357,7 @@ Partial Module MOD_Footings
 
         End Sub
 
-        Public Sub DrawBotRebars3D(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyColor As System.Drawing.Color)
+        Public Sub DrawBotRebars3D(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyColor As System.Drawing.Color)
             For Each SL In SlabStrips
                 For Each SLS In SL.Strips
                     For Each R3 In SLS.RPLACEDbot
@@ -366,7 +366,7 @@ Partial Module MOD_Footings
                 Next
             Next
         End Sub
-        Public Sub DrawTopRebars3D(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyColor As System.Drawing.Color)
+        Public Sub DrawTopRebars3D(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyColor As System.Drawing.Color)
             For Each SL In SlabStrips
                 For Each SLS In SL.Strips
                     For Each R3 In SLS.RPLACEDtop
@@ -375,7 +375,7 @@ Partial Module MOD_Footings
                 Next
             Next
         End Sub
-        Public Sub DrawRebar3D(ByRef R3 As Rebar3D, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyColor As System.Drawing.Color)
+        Public Sub DrawRebar3D(ByRef R3 As Rebar3D, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyColor As System.Drawing.Color)
             If R3.N.Count < 1 Then Exit Sub
 
             ' The bar diameter is converted to pixels and rounded to a whole width, at least 1 px,
@@ -399,7 +399,7 @@ Partial Module MOD_Footings
         ''' Needs at least two nodes, because the label is placed on the first segment N(0)-N(1). A
         ''' one-node bar passes the check above and then fails on index 1.
         ''' </summary>
-        Public Sub DrawRebar3Dname(ByRef R3 As Rebar3D, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As System.Drawing.Brush, offset As Integer)
+        Public Sub DrawRebar3Dname(ByRef R3 As Rebar3D, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As System.Drawing.Brush, offset As Integer)
             If R3.N.Count < 1 Then Exit Sub
 
             Dim PNT(R3.N.Count - 1) As PointF
@@ -422,7 +422,7 @@ Partial Module MOD_Footings
             RotateStringCentered(g, R3.R.Name, Angle3, Xpix, Ypix, MyFontMedium)
         End Sub
 
-        Public Sub DrawBotRebars3Dname(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As System.Drawing.Brush)
+        Public Sub DrawBotRebars3Dname(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As System.Drawing.Brush)
             For Each SL In SlabStrips
                 For Each SLS In SL.Strips
                     For Each R3 In SLS.RPLACEDbot
@@ -435,7 +435,7 @@ Partial Module MOD_Footings
                 Next
             Next
         End Sub
-        Public Sub DrawTopRebars3Dname(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As System.Drawing.Brush)
+        Public Sub DrawTopRebars3Dname(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As System.Drawing.Brush)
             For Each SL In SlabStrips
                 For Each SLS In SL.Strips
                     For Each R3 In SLS.RPLACEDtop
@@ -446,7 +446,7 @@ Partial Module MOD_Footings
             Next
         End Sub
 
-        Public Sub DrawPunchingShearLines(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyColor As System.Drawing.Color, ByRef MyN As Integer, OptTensionOnly As Boolean)
+        Public Sub DrawPunchingShearLines(ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyColor As System.Drawing.Color, ByRef MyN As Integer, OptTensionOnly As Boolean)
             ' OptTensionOnly switches to the tension results and an OrangeRed pen.
             If OptTensionOnly = False Then
                 Dim MyPen As Pen = New Pen(Color.Red)
@@ -488,7 +488,7 @@ Partial Module MOD_Footings
                 End Try
             End If
         End Sub
-        Public Sub DrawLinePath(ByRef R3 As LinePath, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyPEN As Pen)
+        Public Sub DrawLinePath(ByRef R3 As LinePath, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyPEN As Pen)
             If R3.PTS.Count < 1 Then Exit Sub
 
             Dim PNT(R3.PTS.Count - 1) As PointF

@@ -83,9 +83,9 @@ Partial Module MOD_Footings
         Public CapMeshResults As New List(Of MOD_PileCapResults.PileCapMeshResults)
         Public CapMeshResultsDyn As New List(Of List(Of MOD_PileCapResults.PileCapMeshResults))
         Public soilMeshResults As New List(Of MOD_PileCapResults.SoilmeshResults)
-        Public UserPerimeter As New ModBorings.SurfaceLine
+        Public UserPerimeter As New SurfaceLineModule.SurfaceLine
         Public MyAreaLoads As New List(Of MOD_AreaLoad.AreaLoad)
-        Public MyLinearLoads As New List(Of MOD_LineLoading.LinearLoad)
+        Public MyLinearLoads As New List(Of LinearLoadModule.LinearLoad)
         '--------------- Graphics objects
         ' Loads
         Private graphicObjectsLoads As New List(Of GraphicsObjectInt)
@@ -104,8 +104,8 @@ Partial Module MOD_Footings
 
         Private graphicObjects3dSoil As New List(Of GraphicsObjectInt)
         '-----------------Design optimization -----------------
-        Public SlabStrips As New List(Of MOD_SlabStrip.SlabStrip)
-        Public PreferredReinforcements As New MOD_SlabStrip.SlabPreferredReinforcementSets
+        Public SlabStrips As New List(Of StripModel.SlabStrip)
+        Public PreferredReinforcements As New StripModel.PreferredReinforcements
         '----------------------------SLab checks
         Public TreatAsSlab As Boolean = True 'determines if the footing is designed as slab + flexure
         Public RAT_MAX_STR As Double = 0 'Max strength value (used for the plot)
@@ -155,7 +155,7 @@ Partial Module MOD_Footings
     End Class
     Public Footings As New List(Of Footing)
 
-    Sub Draw_Footings(ByRef g As Drawing.Graphics, ByRef FF As List(Of Footing), ByRef MyN As Integer, ByRef MyG As MODgraphs.GraphSetting, ByVal Xo As Double, ByVal Yo As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection, ConsiderYlims As Boolean, y1Min As Double, y1Max As Double)
+    Sub Draw_Footings(ByRef g As Drawing.Graphics, ByRef FF As List(Of Footing), ByRef MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ConsiderYlims As Boolean, y1Min As Double, y1Max As Double)
         Dim i As Integer
         For i = 0 To FF.Count - 1
 

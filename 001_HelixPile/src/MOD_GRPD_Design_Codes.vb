@@ -17,8 +17,8 @@ Module MOD_GRPD_Design_Codes
         End Sub
         ' Section 9.7.3.4 page 9-150
         Public Shared Function Return_Vf_LRFD(ByRef M As GFRP_Material, ByRef PHI_MAT As Double,
-                                              ByRef SEC As ConcreteSection, ByRef MyI As ProjectInformation, ByVal OptLookAtBot As Boolean,
-                                              ByRef myxml As MyXML_Result, ByVal TreatAsSlab As Boolean, ByRef Asw_Calc As Double) As Double
+                                              ByRef SEC As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal OptLookAtBot As Boolean,
+                                              ByRef myxml As FormulaFormatting.FractionBuilder, ByVal TreatAsSlab As Boolean, ByRef Asw_Calc As Double) As Double
 
             ' Asw_Calc returns the area used so the caller can report it.
             Dim Asw As Double = SEC.Return_Asw(TreatAsSlab)
@@ -29,8 +29,8 @@ Module MOD_GRPD_Design_Codes
                                       myxml, dv, Asw, SEC.Rv, SEC.Sv)
         End Function
         Public Shared Function Return_Vf_LRFD_DET(ByRef M As GFRP_Material, ByRef PHI_MAT As Double,
-                                                  ByRef SEC As ConcreteSection, ByRef MyI As ProjectInformation, ByVal OptLookAtBot As Boolean,
-                                                  ByRef myxml As MyXML_Result, ByRef dv As Double, ByRef Av As Double,
+                                                  ByRef SEC As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal OptLookAtBot As Boolean,
+                                                  ByRef myxml As FormulaFormatting.FractionBuilder, ByRef dv As Double, ByRef Av As Double,
                                                   ByRef Rv As Rebar, ByRef sv As Double) As Double
 
 
@@ -101,7 +101,7 @@ Module MOD_GRPD_Design_Codes
         ''' changes.
         ''' </summary>
         Public Shared Function Return_ffv(ByRef M As GFRP_Material, ByRef Av As Double, ByRef Rv As Rebar, ByRef dv As Double, ByRef sv As Double,
-                                          ByRef myxml As MyXML_Result, ByRef Ce As Double, ByRef SEC As ConcreteSection, ByRef MyI As ProjectInformation) As Double
+                                          ByRef myxml As FormulaFormatting.FractionBuilder, ByRef Ce As Double, ByRef SEC As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             'ffv = (0.05 r.bent/Db + 0.3) f
             '  where f is Ce*Fy
@@ -133,7 +133,7 @@ Module MOD_GRPD_Design_Codes
 
 
         Public Shared Function Vs_COL(ByRef S As Double, ByRef Av As Double, ByRef Fy As Double,
-                                      ByRef d As Double, ByRef IsSpiral As Double, ByRef MyXML As MyXML_Result, ByRef MyI As ProjectInformation) As Double
+                                      ByRef d As Double, ByRef IsSpiral As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Theta As Double, Vs As Double
 
             ' Any nonzero IsSpiral takes the inclined spiral branch.
@@ -159,7 +159,7 @@ Module MOD_GRPD_Design_Codes
 
 
         Public Shared Function ReturnConcreteShearArea(ByRef C As ConcreteSection, ByRef LookAtX As Boolean, ByRef OptLookAtBot As Boolean,
-                                                       ByRef MyXML As MyXML_Result, ByRef Myi As ProjectInformation) As Double
+                                                       ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Myi As ProjectInfoHelper.ProjectInfo2) As Double
             'Get area
             Dim dv As Double = C.Return_Dv(OptLookAtBot)
 
@@ -189,7 +189,7 @@ Module MOD_GRPD_Design_Codes
             End Select
         End Function
 
-        Public Shared Function Return_PHI_MAT(ByRef tempUserCode As General_SoilCode, ByRef IsInGround As Boolean) As Double
+        Public Shared Function Return_PHI_MAT(ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef IsInGround As Boolean) As Double
 
             Dim IsSLS As Boolean = False
 
@@ -227,7 +227,7 @@ Module MOD_GRPD_Design_Codes
         ' fr =0.24*(LamdaW)*sqrt(fc')
         ' LamdaW = 7.5*gammac, between 0.75 and 1
 
-        Public Shared Function AASHTO_concrete_fr(ByRef fc As Double, ByRef gammac As Double, ByRef MyI As ProjectInformation) As Double
+        Public Shared Function AASHTO_concrete_fr(ByRef fc As Double, ByRef gammac As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim ConvertG As Double = gammac
             Dim Convertfc As Double = fc
             Dim LamdaW As Double = 1.0
@@ -250,14 +250,14 @@ Module MOD_GRPD_Design_Codes
         ' In negative moment section, Mn shall at least be equal to 1.6Mcr (revised 2017)
         ' where Mcr is cracking moment for prestressed members, or the moment causing
         ' a tensile stress in the concrete equal to modulus of rupture, Fr for concrete not prestressed
-        Public Shared Function AASHTO_MinFactoredMoment_FromConcCracking(ByRef c As ConcreteSection, ByRef MyI As ProjectInformation, Optional ByVal Mdnc As Double = 0) As Object
+        Public Shared Function AASHTO_MinFactoredMoment_FromConcCracking(ByRef c As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByVal Mdnc As Double = 0) As Object
             Dim Sxx As Double = c.Return_Sxx(False)
             ' The same modulus is passed for Sxc and Sxnc, so the Mdnc term drops out and the
             ' result is 1.6 fr Sxx whatever Mdnc is.
             Return AASHTO_MinFactoredMoment_FromConcCracking(ModMain.Concrete.Item(c.ConcMatIndex).Fc, ModMain.Concrete.Item(c.ConcMatIndex).g, MyI, Sxx, Sxx, Mdnc)
 
         End Function
-        Public Shared Function AASHTO_MinFactoredMoment_FromConcCracking(ByRef fc As Double, ByRef gammac As Double, ByRef MyI As ProjectInformation,
+        Public Shared Function AASHTO_MinFactoredMoment_FromConcCracking(ByRef fc As Double, ByRef gammac As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                                          ByRef Sxc As Double, ByRef Sxnc As Double, ByRef Mdnc As Double) As Double
 
 
@@ -266,7 +266,7 @@ Module MOD_GRPD_Design_Codes
 
 
         End Function
-        Public Shared Function MeetsMinFactoredMoment(ByRef c As ConcreteSection, ByRef wres As HelicalPileResults, ByRef MyN As Integer, ByRef MyI As ProjectInformation) As Boolean
+        Public Shared Function MeetsMinFactoredMoment(ByRef c As ConcreteSection, ByRef wres As HelicalPileResults, ByRef MyN As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Boolean
             Dim MinMac As Double = AASHTO_MinFactoredMoment_FromConcCracking(c, MyI)
 
             ' Every result point must reach the minimum about both axes. An empty result array
@@ -281,7 +281,7 @@ Module MOD_GRPD_Design_Codes
         ' minimum temperature and shringage mesh
         ' Pavement design per 9.7.3.16.1-1
 
-        Public Shared Function MinShringageReinf(ByRef M As GFRP_Material, ByRef Rs As Rebar, ByRef IsInGround As Boolean, ByRef MyI As ProjectInformation) As Double
+        Public Shared Function MinShringageReinf(ByRef M As GFRP_Material, ByRef Rs As Rebar, ByRef IsInGround As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             ' Page 9-152
             ' Rs=min[max[3132/(E*Fy), 0.0014], 0.0036]
 
@@ -303,14 +303,14 @@ Module MOD_GRPD_Design_Codes
         End Function
         ' For larger than 3.5, can be spiral, can't use this for interior reinforcement
 
-        Public Shared Function MeetsMinShearReinfSize(ByRef C As ConcreteSection, ByRef MyI As ProjectInformation, ByRef dmin As Double) As Boolean
+        Public Shared Function MeetsMinShearReinfSize(ByRef C As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef dmin As Double) As Boolean
             dmin = MinShearReinfSize(C, MyI)
             ' Passes only when the shear bar diameter does not exceed dmin. dmin is set for the
             ' caller either way.
             If C.Rv.D <= dmin Then Return True
             Return False
         End Function
-        Public Shared Function MinShearReinfSize(ByRef C As ConcreteSection, ByRef MyI As ProjectInformation) As Double
+        Public Shared Function MinShearReinfSize(ByRef C As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim MAXDIAM As Double = 24
             Dim DBARMIN As Double = 0.25
             Dim DBARMAX As Double = 0.375
@@ -331,7 +331,7 @@ Module MOD_GRPD_Design_Codes
         End Function
 
 
-        Public Shared Function MinShearReinSpacing(ByRef C As ConcreteSection, ByRef MyI As ProjectInformation) As Double
+        Public Shared Function MinShearReinSpacing(ByRef C As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Min1 As Double = 1.0
             If MyI.UnitSystem > 1 Then
                 Dim MyC As UnitConversion = DetermineUnitConvertor(1, MyI.UnitSystem)
@@ -340,7 +340,7 @@ Module MOD_GRPD_Design_Codes
             ' For example, Db = 0.5 gives 1.5 in unit system 1.
             Return C.Rv.D + Min1
         End Function
-        Public Shared Function MinShearReinfArea(ByRef c As ConcreteSection, ByRef M As GFRP_Material, ByRef MyI As ProjectInformation) As Double
+        Public Shared Function MinShearReinfArea(ByRef c As ConcreteSection, ByRef M As GFRP_Material, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'Af=max{(0.24*sqrt(f'c)*bw*s)/ffv), (0.05*bw*s)/ffv  ) 'in^2
             ' Pg 9-158
 
@@ -398,7 +398,7 @@ Module MOD_GRPD_Design_Codes
         End Function
 
         ' page 9-160
-        Public Shared Function MaxShearReinfSpacing(ByRef c As ConcreteSection, ByRef MyI As ProjectInformation) As Double
+        Public Shared Function MaxShearReinfSpacing(ByRef c As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Min15 As Double
             Dim Min30 As Double
             Dim OTHER As Double

@@ -22,7 +22,7 @@ Partial Module MOD_Helical
         ''' Draws the active pile for MyStage: the shaft segments, then the fins, then the optional
         ''' bell, all offset by Xo and Yo in MyG's scale.
         ''' </summary>
-        Sub drawNH(ByRef g As Graphics, ByRef NonHelicalSections As List(Of Object), ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As Font, Optional ByVal LoadFromWizard As Boolean = False, Optional ByRef HasPlate As Boolean = False, Optional ByRef EmbedDX As Double = 0, Optional ByRef Bplate As Double = 0, Optional ByRef Tplate As Double = 0)
+        Sub drawNH(ByRef g As Graphics, ByRef NonHelicalSections As List(Of Object), ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As Font, Optional ByVal LoadFromWizard As Boolean = False, Optional ByRef HasPlate As Boolean = False, Optional ByRef EmbedDX As Double = 0, Optional ByRef Bplate As Double = 0, Optional ByRef Tplate As Double = 0)
             Dim a As Integer, X1 As Integer, Y1 As Integer, X2 As Integer, Y2 As Integer
             Dim MyPen As Pen = New Pen(Color.DimGray)
             Dim myBrush As SolidBrush = New SolidBrush(Color.Black)

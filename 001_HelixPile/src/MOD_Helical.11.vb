@@ -15,7 +15,7 @@ Partial Module MOD_Helical
         ''' Draws each Li section of the current stage as its own hatched quadrilateral, coloured by
         ''' the soil of its zone.
         ''' </summary>
-        Public Sub drawStoneColumn(ByRef g As Graphics, ByRef NonHelicalSections As List(Of MOD_StoneColumn.StoneColumn), ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As MODgraphs.GraphSetting, ByVal MyI As MODprojectInfo.ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As System.Drawing.Font, Optional ByVal LoadFromWizard As Boolean = False, Optional ByRef HasPlate As Boolean = False, Optional ByRef EmbedDX As Double = 0, Optional ByRef Bplate As Double = 0, Optional ByRef Tplate As Double = 0)
+        Public Sub drawStoneColumn(ByRef g As Graphics, ByRef NonHelicalSections As List(Of StoneColumnCalculator.StoneColumn), ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As System.Drawing.Font, Optional ByVal LoadFromWizard As Boolean = False, Optional ByRef HasPlate As Boolean = False, Optional ByRef EmbedDX As Double = 0, Optional ByRef Bplate As Double = 0, Optional ByRef Tplate As Double = 0)
             Dim MyPen As New Pen(DimGray)
             Dim MySolidBrush As New SolidBrush(Black)
 
@@ -174,7 +174,7 @@ Partial Module MOD_Helical
         End Sub
 
 
-        Public Sub drawStoneColumnStressCheck(ByRef g As Graphics, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As MODgraphs.GraphSetting, ByRef MyFont As System.Drawing.Font)
+        Public Sub drawStoneColumnStressCheck(ByRef g As Graphics, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyFont As System.Drawing.Font)
             Dim MyPen As New Pen(DimGray)
             Dim MySolidBrush As New SolidBrush(Black)
 
@@ -300,7 +300,7 @@ Partial Module MOD_Helical
             rotatePoint(xg, yg, zg, 0, 0, 0, 0, 0, AnglePlan / 360 * 2 * Math.PI)
         End Sub
 
-        Public Sub drawdimensionsNH(ByRef g As Graphics, ByRef NonHelicalSections As List(Of Object), ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As MODgraphs.GraphSetting, ByVal MyI As MODprojectInfo.ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As System.Drawing.Font)
+        Public Sub drawdimensionsNH(ByRef g As Graphics, ByRef NonHelicalSections As List(Of Object), ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As System.Drawing.Font)
             Dim i As Integer
 
             Dim MyPen As New Pen(DimGray)
@@ -406,7 +406,7 @@ Partial Module MOD_Helical
         End Sub
         Public Sub DrawDimensions(ByRef g As Graphics,
                        ByVal MyTB As Helical_Anchor,
-                       ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As MODgraphs.GraphSetting, ByVal MyI As MODprojectInfo.ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As System.Drawing.Font)
+                       ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As System.Drawing.Font)
             Dim i As Integer
 
             Dim MyPen As New Pen(DimGray)
@@ -553,7 +553,7 @@ Partial Module MOD_Helical
 
         Public Sub DrawSideArrowNH(ByRef g As Graphics,
                        ByVal MyTB As Helical_Anchor,
-                       ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As MODgraphs.GraphSetting, ByVal MyI As MODprojectInfo.ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As System.Drawing.Font, ByVal OptIncludeShaftFriction As Boolean, ByRef OptShowTension As Boolean)
+                       ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As System.Drawing.Font, ByVal OptIncludeShaftFriction As Boolean, ByRef OptShowTension As Boolean)
             'HELICAL ELLIPSE
 
             ' Compute center of original circle

@@ -4,7 +4,7 @@ Partial Module MOD_Helical
     Partial Public Class Helical_Pile
 
 
-        Public Sub DrawSideArrow(ByRef g As Graphics, MyTB As Helical_Anchor, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As Font, OptIncludeShaftFriction As Boolean, ByRef OptShowTension As Boolean)
+        Public Sub DrawSideArrow(ByRef g As Graphics, MyTB As Helical_Anchor, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As Font, OptIncludeShaftFriction As Boolean, ByRef OptShowTension As Boolean)
             Dim DimAx As Double
             Dim LAX As Integer
             Dim i As Integer
@@ -100,7 +100,7 @@ Partial Module MOD_Helical
         End Sub
 
 
-        Public Sub DrawSideArrowBeyondPlates(ByRef g As Graphics, ByVal MyTB As Helical_Anchor, MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As Font, OptIncludeShaftFriction As Boolean, ByRef OptShowTension As Boolean)
+        Public Sub DrawSideArrowBeyondPlates(ByRef g As Graphics, ByVal MyTB As Helical_Anchor, MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As Font, OptIncludeShaftFriction As Boolean, ByRef OptShowTension As Boolean)
             Dim DimAx As Double
             Dim LAX As Integer
             Dim i As Integer
@@ -187,7 +187,7 @@ Partial Module MOD_Helical
         End Sub
 
 
-        Public Sub DrawDistribution(ByRef g As Graphics, MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByRef MyFont As Font, ByRef SCLdraw As Double, TranLevel As Integer, ByRef STRP As StressPoint)
+        Public Sub DrawDistribution(ByRef g As Graphics, MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyFont As Font, ByRef SCLdraw As Double, TranLevel As Integer, ByRef STRP As StressPoint)
 
             Dim i As Integer
 
@@ -333,7 +333,7 @@ Partial Module MOD_Helical
         End Function
 
 
-        Public Sub DrawPlanHelicalPile(ByRef g As Graphics, ByRef MyN As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByRef HA As Helical_Anchor, ByRef MyXpile As Double, ByRef MyYpile As Double, ByRef THETA As Double, _
+        Public Sub DrawPlanHelicalPile(ByRef g As Graphics, ByRef MyN As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef HA As Helical_Anchor, ByRef MyXpile As Double, ByRef MyYpile As Double, ByRef THETA As Double, _
                                      Optional PlanDetect As DetectionPath = Nothing)
 
             Dim BrushWF As Brush

@@ -325,7 +325,7 @@ Partial Module MOD_Helical
             Me.Z += DZ
         End Sub
 
-        Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef LOADTYPE As Integer, ByRef MyXL As MyXML_Result, ByRef FS_SHAFT As Double) As Object
+        Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef LOADTYPE As Integer, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef FS_SHAFT As Double) As Object
             Dim TMPCODE As New General_SoilCode, TC As Integer
             'Created to generate FIGs ONLY, not for Design
             TMPCODE.ResetCases(0)
@@ -333,7 +333,7 @@ Partial Module MOD_Helical
             DS.Return_TempUserCode(MyN, TC, TMPCODE)
             Return Return_DesignPileWeight(MyN, DS, LOADTYPE, MyXL, FS_SHAFT, TMPCODE)
         End Function
-        Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef LOADTYPE As Integer, ByRef MyXL As MyXML_Result, ByRef FS_SHAFT As Double, ByRef tempUserCode As General_SoilCode) As Double
+        Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef LOADTYPE As Integer, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef FS_SHAFT As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
             Dim DESQ As Double
             Return_DesignPileWeight = Me.PileWeight
             DESQ = FS_SHAFT

@@ -578,7 +578,7 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
         ''' Sets the sketch bounds around the pile. The margin w is 10 when UnitSystem is 1 or less,
         ''' and 3 otherwise. The same margin stands in for the plate diameter at the toe.
         ''' </summary>
-        Public Sub SetProjectInfoForPile(ByRef MyI As ProjectInformation, ByRef MyN As Integer, ByRef DS As DesignSection)
+        Public Sub SetProjectInfoForPile(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyN As Integer, ByRef DS As DesignSection)
             Dim w As Double
             w = 10
             If GeneralInfo().UnitSystem > 1 Then

@@ -17,7 +17,7 @@ Partial Module MOD_Helical
         ''' only when both HA.ExamineDesignLife and OptIncludeCorrosion are set, and the loss is
         ''' read from MyRES.TlossSteel(MyN).
         ''' </summary>
-        Public Function Kaxial_Shaft(ByRef MyN As Integer, ByRef H As MOD_Helical.Helical_Anchor, ByRef L As Double, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef OptIncludeCorrosion As Boolean, ByRef OptIncludeAeff As Boolean, ByRef Lpos As Double, ByRef MyRES As MOD_HelicalPileResults.HelicalPileResults) As Double
+        Public Function Kaxial_Shaft(ByRef MyN As Integer, ByRef H As MOD_Helical.Helical_Anchor, ByRef L As Double, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptIncludeCorrosion As Boolean, ByRef OptIncludeAeff As Boolean, ByRef Lpos As Double, ByRef MyRES As MOD_HelicalPileResults.HelicalPileResults) As Double
             Dim Sp As Double
             Dim TotalRebarArea As Double
             Dim mycalculatedarea As Double
@@ -134,7 +134,7 @@ Partial Module MOD_Helical
         End Function
 
         'Axial Stiffness based on Eff Area method
-        Public Function Kaxial_ShaftNH(ByRef MyN As Integer, ByRef L As Double, ByVal sectionId As Integer, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef OptIncludeCorrosion As Boolean, ByRef OptIncludeAeff As Boolean, ByRef Lpos As Double) As Double
+        Public Function Kaxial_ShaftNH(ByRef MyN As Integer, ByRef L As Double, ByVal sectionId As Integer, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptIncludeCorrosion As Boolean, ByRef OptIncludeAeff As Boolean, ByRef Lpos As Double) As Double
             Dim EA As Double = 0
             'axial stiffness is computed based ONLY on ECT section
             EA = ModMain.NonHelicalSections(sectionId).getA(False)
@@ -149,7 +149,7 @@ Partial Module MOD_Helical
         End Function
 
         'Axial Stiffness based on Eff Area method
-        Public Function Kaxial_NH(ByRef NH As Object, ByRef tempL As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef LoadType As Integer, Optional ByVal nonprismatic As Boolean = False, Optional ByVal rescalefactor As Single = 1) As Double
+        Public Function Kaxial_NH(ByRef NH As Object, ByRef tempL As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LoadType As Integer, Optional ByVal nonprismatic As Boolean = False, Optional ByVal rescalefactor As Single = 1) As Double
             Dim tempCS As New MOD_ConcreteSections.ConcreteSection(1)
             If nonprismatic Then
                 tempCS = NH.getConcreteSection(True, rescalefactor)

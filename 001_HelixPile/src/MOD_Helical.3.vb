@@ -225,7 +225,7 @@ Partial Module MOD_Helical
         ''' Dpipe and Ashaft are subtracted before ConvDX is applied, so both must be in the same
         ''' units as Dh. A shape outside the four constants returns 0.
         ''' </summary>
-        Public Overloads Function RecalculateArea(ByRef Dpipe As Double, ByRef MyI As ProjectInformation, Optional ByVal Ashaft As Double = -1) As Double
+        Public Overloads Function RecalculateArea(ByRef Dpipe As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByVal Ashaft As Double = -1) As Double
 
             Dim Asubtract As Double
             Asubtract = Math.PI * 0.25 * (Dpipe) ^ 2
@@ -292,7 +292,7 @@ Partial Module MOD_Helical
         Public B As Double
         Public Bext As Double
 
-        Public Sub Draw(ByRef MyN As Integer, ByRef g As Graphics, ByRef H As Helical_Pile, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As MODgraphs.GraphSetting, ByVal MyI As ProjectInformation, MyPen As Pen)
+        Public Sub Draw(ByRef MyN As Integer, ByRef g As Graphics, ByRef H As Helical_Pile, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, MyPen As Pen)
             Dim ScaleX As Double = MyG.ScaleX
             Dim ScaleY As Double = MyG.ScaleY
 
@@ -362,7 +362,7 @@ Partial Module MOD_Helical
         Public MyNSPT() As Double
         Public MyNSPT_TENS() As Double
 
-        Public MyXML() As MOD_XmlResults.MyXML_Result
+        Public MyXML() As FormulaFormatting.FractionBuilder
 
         Public MyPY() As PYresponse
         Public MyPYtension() As PYresponse
@@ -415,7 +415,7 @@ Partial Module MOD_Helical
 
         End Sub
 
-        Public Sub Draw(ByRef MyN As Integer, ByRef g As Graphics, ByRef H As Helical_Pile, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As MODgraphs.GraphSetting, ByVal MyI As ProjectInformation, MyPen As Pen)
+        Public Sub Draw(ByRef MyN As Integer, ByRef g As Graphics, ByRef H As Helical_Pile, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, MyPen As Pen)
             Dim ScaleX As Double = MyG.ScaleX
             Dim ScaleY As Double = MyG.ScaleY
 

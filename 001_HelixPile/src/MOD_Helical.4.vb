@@ -1,7 +1,7 @@
 Partial Module MOD_Helical
     Partial Public Class HelicPlateResults
 
-        Public Sub DrawResult(ByRef MyN As Integer, ByRef g As Graphics, ByRef H As Helical_Pile, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByVal MyPen As Pen, ByRef SCLR As Double, ByRef RTYPE As Integer, ByRef OptShowInTension As Boolean, ByRef OptPlaceTextAtBottom As Boolean, ByRef MyFont As Font)
+        Public Sub DrawResult(ByRef MyN As Integer, ByRef g As Graphics, ByRef H As Helical_Pile, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyPen As Pen, ByRef SCLR As Double, ByRef RTYPE As Integer, ByRef OptShowInTension As Boolean, ByRef OptPlaceTextAtBottom As Boolean, ByRef MyFont As Font)
             ' Any error aborts the rest of the drawing silently, for example MyN outside the
             ' result arrays. Parts already drawn stay on the canvas.
             On Error GoTo L0
@@ -164,7 +164,7 @@ L0:
         ''' together. DrawResult stores its end points in Integers, which rounds them, while P1 and
         ''' P2 keep fractions.
         ''' </summary>
-        Public Sub ReturnDrawCoordinates(ByRef MyN As Integer, ByRef H As Helical_Pile, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByVal MyPen As Pen, ByRef P1 As PointF, ByRef P2 As PointF)
+        Public Sub ReturnDrawCoordinates(ByRef MyN As Integer, ByRef H As Helical_Pile, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyPen As Pen, ByRef P1 As PointF, ByRef P2 As PointF)
             Dim Dx1, Dy1, DH As Double
 
             Dim ScaleX As Double = MyG.ScaleX

@@ -325,7 +325,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         ''' Only MyI.UnitSystem is read from MyI. The tieback below is built from
         ''' MOD_3D_Project.GeneralInfo, not from MyI.
         ''' </summary>
-        Sub New(ByRef MyI As ProjectInformation)
+        Sub New(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
             MyTB = New MOD_Tiebacks.Tieback(MOD_3D_Project.GeneralInfo)
             ExposureClassification = 0

@@ -507,7 +507,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             End If
 
         End Sub
-        Public Sub SetDefaultPY(ByRef MyI As ProjectInformation)
+        Public Sub SetDefaultPY(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
             ' Nine deflection steps, DX(0) to DX(8), always starting at zero. The imperial steps
             ' are in inches.

@@ -242,7 +242,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
         End Sub
 
-        Public Sub SetDefaultDX(ByRef MyI As MODprojectInfo.ProjectInformation)
+        Public Sub SetDefaultDX(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ReDim DX(10)
             'meters area
             Select Case MyI.UnitSystem

@@ -15,7 +15,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
     ''' Writes s under an element named GenName with an ID attribute. Each point becomes a numbered
     ''' Point element with X and Z children.
     ''' </summary>
-    Sub WriteDpointArrayToXML(ByRef x As XmlWriter, ByRef s As Dpoint(), ByRef GenName As String, ByRef ID As String)
+    Sub WriteDpointArrayToXML(ByRef x As XmlWriter, ByRef s As GraphDrawing2.DataPoint(), ByRef GenName As String, ByRef ID As String)
 
         Dim i, n As Integer
 
@@ -47,7 +47,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
     ''' <summary>
     ''' Same layout as the array writer, so either reader accepts the output. Npoints is Count - 1.
     ''' </summary>
-    Sub WriteDpointListToXML(ByRef x As XmlWriter, ByRef s As List(Of Dpoint), ByRef GenName As String, ByRef ID As String)
+    Sub WriteDpointListToXML(ByRef x As XmlWriter, ByRef s As List(Of GraphDrawing2.DataPoint), ByRef GenName As String, ByRef ID As String)
 
         Dim i, n As Integer
 
@@ -264,7 +264,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
 #Region "Reading data from XML files"
 
-    Sub ReadDpointArrayFromXML(ByRef xL As XmlNode, ByRef s() As Dpoint)
+    Sub ReadDpointArrayFromXML(ByRef xL As XmlNode, ByRef s() As GraphDrawing2.DataPoint)
 
         Dim M, k As XmlNode
         Dim i, n As Integer
@@ -293,7 +293,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         Next
     End Sub
 
-    Sub ReadDpointListFromXML(ByRef xL As XmlNode, ByRef s As List(Of Dpoint))
+    Sub ReadDpointListFromXML(ByRef xL As XmlNode, ByRef s As List(Of GraphDrawing2.DataPoint))
 
         Dim M, k As XmlNode
         Dim i As Integer

@@ -177,7 +177,7 @@ Module MOD_HelicalPileResults
         Dim Nspt() As Double
         Dim N10() As Double
 
-        Dim MyXML() As MOD_XmlResults.MyXML_Result
+        Dim MyXML() As FormulaFormatting.FractionBuilder
 
         Dim Vpile() As Double 'Volume based on perimeter alpha * area of Cylinder/unit length
         Dim Omega() As Double
@@ -512,7 +512,7 @@ Module MOD_HelicalPileResults
         Public TorqueRequired As Double
 
 
-        Public MyXML() As MOD_XmlResults.MyXML_Result
+        Public MyXML() As FormulaFormatting.FractionBuilder
 
 
         Public LateralPY() As LateralPileStagePYresults
@@ -1053,7 +1053,7 @@ Module MOD_HelicalPileResults
             End If
 
         End Sub
-        Public Sub GenerateStressPointTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef HP As MOD_Helical.Helical_Pile)
+        Public Sub GenerateStressPointTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef HP As MOD_Helical.Helical_Pile)
             S = Nothing
             Dim nT As Integer
             Dim iStart As Integer = 0
@@ -1191,7 +1191,7 @@ Module MOD_HelicalPileResults
 
             End If
         End Sub
-        Public Sub GenerateStressPointTableLateral(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation)
+        Public Sub GenerateStressPointTableLateral(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             S = Nothing
             Dim nT As Integer
             Dim iStart As Integer = 0
@@ -1303,7 +1303,7 @@ Module MOD_HelicalPileResults
         End Sub
 
 
-        Public Sub GenerateLateralAnalysisPointResultsTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyN As Integer)
+        Public Sub GenerateLateralAnalysisPointResultsTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyN As Integer)
             S = Nothing
             Dim nT As Integer
             Dim iStart As Integer = 0
@@ -1373,7 +1373,7 @@ Module MOD_HelicalPileResults
 
         End Sub
 
-        Public Sub DrawTorqueGraph(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, MyInfo As MODprojectInfo.ProjectInformation, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As MODgraphs.GraphSetting, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptShowCAP As Boolean, ByRef AddYtitle As Integer, ByRef AddXoffset As Integer, ByRef SP As MOD_PileClass.Pile)
+        Public Sub DrawTorqueGraph(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptShowCAP As Boolean, ByRef AddYtitle As Integer, ByRef AddXoffset As Integer, ByRef SP As MOD_PileClass.Pile)
 
             Dim MyGrdPrms As MODgraphs.GraphSetting
             Dim Xmin As Double

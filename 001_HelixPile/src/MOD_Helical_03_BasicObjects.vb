@@ -112,7 +112,7 @@ Partial Module MOD_Helical
         ''' are converted and rounded only when the project uses a higher system. UnitSystem is
         ''' 1-based and UnitConvert is 0-based.
         ''' </summary>
-        Public Sub SetDefault(ByRef T() As TorqueFactorProfile, ByRef MyI As MODprojectInfo.ProjectInformation)
+        Public Sub SetDefault(ByRef T() As TorqueFactorProfile, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ReDim T(1)
             T(0) = New TorqueFactorProfile
             T(0).SetDefaultAC358()

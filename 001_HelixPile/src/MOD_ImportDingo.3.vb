@@ -461,7 +461,7 @@ Partial Module MOD_ImportDingo
 
             Return iDFluid
         End Function
-        Public Sub SetProjectInfoFromInfo(ByRef d As DingoFile, ByRef MyI As ProjectInformation)
+        Public Sub SetProjectInfoFromInfo(ByRef d As DingoFile, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' The reset runs first, so fields not set here keep their reset values.
             ResetProjectInfo(MyI, 2)
             MyI.Name = d.ProjectInfo.Name
@@ -507,7 +507,7 @@ Partial Module MOD_ImportDingo
         ''' longitude. Address, city and country are copied from MyI, so project info should be
         ''' filled first.
         ''' </summary>
-        Public Sub ImportLocationSiteToMapRef(ByRef d As DingoFile, ByRef m As MapReference, ByRef MyI As ProjectInformation)
+        Public Sub ImportLocationSiteToMapRef(ByRef d As DingoFile, ByRef m As MapReference, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             For Each loc In d.Locations
                 Dim easting As Double
                 Dim northing As Double

@@ -98,7 +98,7 @@ Partial Module MOD_ImportFHWAdatabase
 
     End Sub
 
-    Private Sub SetProjectInfoFromFHWA(ByVal projectInfo As FHWAProjectInfo, ByRef MyI As ProjectInformation)
+    Private Sub SetProjectInfoFromFHWA(ByVal projectInfo As FHWAProjectInfo, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
         ' With this setting a failing assignment is skipped and the next one runs, so a partly
         ' filled ProjectInformation is possible.

@@ -143,7 +143,7 @@ Module MOD_NewDrawingFunctions
     ''' and the scales in MyG. It has to run after the view or data change and before any Detect
     ''' call, or clicks are tested against old outlines.
     ''' </summary>
-    Public Sub UpdateDetectionPaths(ByRef DS As DesignSection, ByRef nDES As Integer, ByRef MyG As GraphSetting, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyN As Integer, ByRef g As Graphics, ByRef SCLload As Double, ByRef limYmin As Double, ByRef limYmax As Double, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef SCLlineLoad As Double, ByRef MyViewInfo As ProjectInformation, ByRef P3 As Project3D_Deep)
+    Public Sub UpdateDetectionPaths(ByRef DS As DesignSection, ByRef nDES As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyN As Integer, ByRef g As Graphics, ByRef SCLload As Double, ByRef limYmin As Double, ByRef limYmax As Double, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef SCLlineLoad As Double, ByRef MyViewInfo As ProjectInfoHelper.ProjectInfo2, ByRef P3 As Project3D_Deep)
         Dim i As Integer
         Dim x1, y1 As Double
         Try
@@ -808,8 +808,8 @@ Module MOD_NewDrawingFunctions
         End Sub
         Public Sub GenerateFromSupport(ByRef MySP As Helical_Pile,
                                        ByVal MyStage As Integer,
-                                       ByRef MyG As GraphSetting,
-                                       ByRef MyI As ProjectInformation,
+                                       ByRef MyG As GraphDrawing2.GraphSettings,
+                                       ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                        ByRef DP As DetectionPath,
                                        ByRef Xo As Integer,
                                        ByRef Yo As Integer,
@@ -835,8 +835,8 @@ Module MOD_NewDrawingFunctions
         Public Sub GenerateFromTieback(ByRef MySP As Support,
                                        ByRef MyTB As Tieback,
                                        ByVal MyStage As Integer,
-                                       ByRef MyG As GraphSetting,
-                                       ByRef MyI As ProjectInformation,
+                                       ByRef MyG As GraphDrawing2.GraphSettings,
+                                       ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                        ByRef DP As DetectionPath,
                                        ByRef Xo As Integer,
                                        ByRef Yo As Integer)
@@ -908,8 +908,8 @@ Module MOD_NewDrawingFunctions
         Public Sub GenerateFromHelical(ByRef MySP As Helical_Pile,
                                        ByRef MyTB As Helical_Anchor,
                                        ByVal MyStage As Integer,
-                                       ByRef MyG As GraphSetting,
-                                       ByRef MyI As ProjectInformation,
+                                       ByRef MyG As GraphDrawing2.GraphSettings,
+                                       ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                        ByRef DP As DetectionPath,
                                        ByRef Xo As Integer,
                                        ByRef Yo As Integer)
@@ -969,8 +969,8 @@ Module MOD_NewDrawingFunctions
         End Sub
         Public Sub GenerateFromHelicalNH(ByRef MySP As Helical_Pile,
                                          ByVal MyStage As Integer,
-                                         ByRef MyG As GraphSetting,
-                                         ByRef MyI As ProjectInformation,
+                                         ByRef MyG As GraphDrawing2.GraphSettings,
+                                         ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                          ByRef DP As DetectionPath,
                                          ByRef Xo As Integer,
                                          ByRef Yo As Integer)
@@ -1087,8 +1087,8 @@ Module MOD_NewDrawingFunctions
         End Sub
         Public Sub GenerateFromSoneColumn(ByRef MySP As Helical_Pile,
                                          ByVal MyStage As Integer,
-                                         ByRef MyG As GraphSetting,
-                                         ByRef MyI As ProjectInformation,
+                                         ByRef MyG As GraphDrawing2.GraphSettings,
+                                         ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                          ByRef DP As DetectionPath,
                                          ByRef Xo As Integer,
                                          ByRef Yo As Integer)
@@ -1362,8 +1362,8 @@ Module MOD_NewDrawingFunctions
         Public Sub GenerateFromSurcharge(ByRef MySU As Surcharge,
                                          ByRef ST() As Stage,
                                          ByVal MyStage As Integer,
-                                         ByRef MyG As GraphSetting,
-                                         ByRef MyI As ProjectInformation,
+                                         ByRef MyG As GraphDrawing2.GraphSettings,
+                                         ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                          ByVal SCLload As Double,
                                          ByRef Xo As Integer,
                                          ByRef Yo As Integer,
@@ -1385,8 +1385,8 @@ Module MOD_NewDrawingFunctions
         Public Sub GenerateFromSurfaceSurcharge(ByRef MySU As Surcharge,
                                          ByRef ST() As Stage,
                                          ByVal MyStage As Integer,
-                                         ByRef MyG As GraphSetting,
-                                         ByRef MyI As ProjectInformation,
+                                         ByRef MyG As GraphDrawing2.GraphSettings,
+                                         ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                          ByVal SCLload As Double,
                                          ByRef Xo As Integer,
                                          ByRef Yo As Integer,
@@ -1504,8 +1504,8 @@ Module MOD_NewDrawingFunctions
         Public Sub GenerateFromSurchargeGeneral(ByRef MySU As Surcharge,
                                          ByRef ST() As Stage,
                                          ByVal MyStage As Integer,
-                                         ByRef MyG As GraphSetting,
-                                         ByRef MyI As ProjectInformation,
+                                         ByRef MyG As GraphDrawing2.GraphSettings,
+                                         ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                          ByVal SCLload As Double,
                                          ByRef Xo As Integer,
                                          ByRef Yo As Integer,
@@ -1567,7 +1567,7 @@ Module MOD_NewDrawingFunctions
         ''' 5, drawn 50 pixels long at scale 10. If the angle lookup throws, the arrow lies at angle
         ''' 0.
         ''' </summary>
-        Public Sub GenerateFromLineLoad(ByRef g As Graphics, ByVal MyL As LineLoad, ByVal MyStage As Integer, ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, ByVal SCLLOAD As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath)
+        Public Sub GenerateFromLineLoad(ByRef g As Graphics, ByVal MyL As LineLoad, ByVal MyStage As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal SCLLOAD As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath)
             Dim x1, y1 As Integer
             Dim Qload As Double = SCLLOAD
             Dim Qlength As Integer = 8
@@ -1600,8 +1600,8 @@ Module MOD_NewDrawingFunctions
         Public Sub GenerateFromLoadGroup(ByRef g As Graphics,
                                          ByVal MyL As LoadGroup,
                                          ByVal MyStage As Integer,
-                                         ByRef MyG As GraphSetting,
-                                         ByRef MyI As ProjectInformation,
+                                         ByRef MyG As GraphDrawing2.GraphSettings,
+                                         ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                          ByVal SCLLOAD As Double,
                                          ByRef Xo As Integer,
                                          ByRef Yo As Integer,
@@ -1639,8 +1639,8 @@ Module MOD_NewDrawingFunctions
                                              ByVal myloadsIndex As Integer,
                                              ByRef MyLoads As TrapLoadGroup,
                                              ByVal MyStage As Integer,
-                                             ByRef MyG As GraphSetting,
-                                             ByRef MyI As ProjectInformation,
+                                             ByRef MyG As GraphDrawing2.GraphSettings,
+                                             ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                              ByVal SCLLOAD As Double,
                                              ByRef Xo As Integer,
                                              ByRef Yo As Integer,
@@ -1771,7 +1771,7 @@ Module MOD_NewDrawingFunctions
         ''' Diamond around the data point, extended to a box over its value label when labels are
         ''' shown. On failure GRP keeps its previous outline.
         ''' </summary>
-        Public Sub GenerateFromPoint(ByRef g As Graphics, ByRef MyD As DataSeriesSettings, ByRef MyG As GraphSetting, ByRef Xval As Double, ByRef Yval As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath)
+        Public Sub GenerateFromPoint(ByRef g As Graphics, ByRef MyD As GraphDrawing2.SeriesStyle, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xval As Double, ByRef Yval As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath)
             Dim x1, y1, i As Integer
             Dim Ratio_X As Double = MyG.ScaleX
             Dim Ratio_Y As Double = MyG.ScaleY
@@ -1875,7 +1875,7 @@ Module MOD_NewDrawingFunctions
         ''' Thin band around a segment for hit testing, 2 pixels thick before Offset_Path runs with
         ''' offset 1. Any failure leaves GRP as it was.
         ''' </summary>
-        Public Sub GenerateFromLine(ByRef g As Graphics, ByRef MyD As DataSeriesSettings, ByRef MyG As GraphSetting, ByRef Xval1 As Double, ByRef Yval1 As Double, ByRef Xval2 As Double, ByRef Yval2 As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath)
+        Public Sub GenerateFromLine(ByRef g As Graphics, ByRef MyD As GraphDrawing2.SeriesStyle, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xval1 As Double, ByRef Yval1 As Double, ByRef Xval2 As Double, ByRef Yval2 As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath)
             Dim x1, y1, X2, Yon, j As Integer
             Dim Ratio_X As Double = MyG.ScaleX
             Dim Ratio_Y As Double = MyG.ScaleY
@@ -1952,7 +1952,7 @@ Module MOD_NewDrawingFunctions
         ''' When on the side, it is a box as wide as the widest layer label plus 20, from the top
         ''' down to the graph bottom.
         ''' </summary>
-        Public Sub GenerateFromBoringSection(ByRef g As Graphics, ByVal MyB As Boring, ByVal MyG As GraphSetting, ByVal MyN As Integer, ByRef DS As DesignSection, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef MyFont As Font, ByRef MyFontC As Font, ByVal ShowOnSideB As Boolean, ByRef PlaceAtRightIfApplicableB As Boolean, ByRef Soils As List(Of Soil))
+        Public Sub GenerateFromBoringSection(ByRef g As Graphics, ByVal MyB As Boring, ByVal MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByRef DS As DesignSection, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef MyFont As Font, ByRef MyFontC As Font, ByVal ShowOnSideB As Boolean, ByRef PlaceAtRightIfApplicableB As Boolean, ByRef Soils As List(Of Soil))
             Dim x1, y1, y2, i, j As Integer
             Dim Ratio_X As Double = MyG.ScaleX
             Dim Ratio_Y As Double = MyG.ScaleY
@@ -2066,8 +2066,8 @@ Module MOD_NewDrawingFunctions
                                                 ByVal MyWT As GroundWaterStageData,
                                                 ByVal MyST As Stage,
                                                 ByVal MyStage As Integer,
-                                                ByRef MyG As GraphSetting,
-                                                ByRef MyI As ProjectInformation,
+                                                ByRef MyG As GraphDrawing2.GraphSettings,
+                                                ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                 ByRef UseCustomXLIMs As Boolean,
                                                 ByRef XcL1 As Double,
                                                 ByRef XcR1 As Double,
@@ -2164,10 +2164,10 @@ Module MOD_NewDrawingFunctions
         ''' Reads the water settings of Project3D.DesignSections(nDES), so nDES must index an
         ''' existing design section.
         ''' </summary>
-        Public Sub GenerateFromGroundWaterSurface(ByRef g As Graphics, ByVal MyWT As GroundWaterStageData, ByVal MyStage As Integer, ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef nDES As Integer)
+        Public Sub GenerateFromGroundWaterSurface(ByRef g As Graphics, ByVal MyWT As GroundWaterStageData, ByVal MyStage As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef nDES As Integer)
             MyWT.CustomSurface.GenerateDetectionPaths(Xo, Yo, MyG, DP, MOD_3D_Project.Project3D.DesignSections(nDES).WaterSettings(0), nDES, g)
         End Sub
-        Public Sub GenerateFromSurfaceLine(ByRef g As Graphics, ByVal MySL As SurfaceLine, ByVal MyStage As Integer, ByRef MyG As GraphSetting, ByRef MyI As ProjectInformation, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef nDES As Integer, ByRef MyD As DataSeriesSettings)
+        Public Sub GenerateFromSurfaceLine(ByRef g As Graphics, ByVal MySL As SurfaceLine, ByVal MyStage As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef DP As DetectionPath, ByRef nDES As Integer, ByRef MyD As GraphDrawing2.SeriesStyle)
             MySL.GenerateDetectionPaths(Xo, Yo, MyG, DP, MyD, nDES, g)
         End Sub
         ''' <summary>

@@ -116,7 +116,7 @@ Module MOD_Norlund_Method
             frictionAngle = Math.Max(Math.Min(frictionAngle, 45), 15)
             Return (Polynomial.PolyVal(Pnq, frictionAngle))
         End Function
-        Public Function getCdValues(ByVal frictionAngle As Double, ByRef DtoF As Double, ByRef MyI As MODprojectInfo.ProjectInformation)
+        Public Function getCdValues(ByVal frictionAngle As Double, ByRef DtoF As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim cd1, cd3, cd2, cd4, cd5, cd6, cd7 As Object
             ' The Cd curves are fitted only from 25 to 40 degrees.
             frictionAngle = Math.Max(Math.Min(frictionAngle, 40), 25)
@@ -139,7 +139,7 @@ Module MOD_Norlund_Method
         ''' <summary>
         ''' V and omega are ByVal, so the conversion and clamping below do not reach the caller.
         ''' </summary>
-        Public Function getKdvalues(ByRef pile As MOD_Helical.Helical_Pile, frictionAngle As Double, NorlundPileType As Integer, ByVal V As Double, ByVal omega As Double, ByRef MyI As MODprojectInfo.ProjectInformation)
+        Public Function getKdvalues(ByRef pile As MOD_Helical.Helical_Pile, frictionAngle As Double, NorlundPileType As Integer, ByVal V As Double, ByVal omega As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim k25v1, k25v2, k25v3, k30v1, k30v2, k30v3, k35v1, k35v2, k35v3, k40v1, k40v2, k40v3 As Double
             Dim kc25, kc30, kc35, kc40 As Object
             If MyI.UnitSystem > 1 Then
@@ -205,7 +205,7 @@ Module MOD_Norlund_Method
         '''     Value=6     Case g: Monotube tapered piles, taper diameter = 0.25LB
         ''' </param>
         ''' <returns></returns>
-        Public Function Norlund_DeltaByFriction_for_PileType(ByRef V As Double, ByRef PileType As Integer, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function Norlund_DeltaByFriction_for_PileType(ByRef V As Double, ByRef PileType As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim QQ, DeltaBYd As Double
             ' QQ is a copy, so the unit conversion does not alter the caller's V even though it is
             ' passed ByRef.
@@ -296,7 +296,7 @@ Module MOD_Norlund_Method
         ''' <param name="PILE_MAT">type of material</param>
         ''' <param name="LbyD">ratio of pile length to diameter of pile</param>
         ''' <returns></returns>
-        Public Function Pile_Adhesion(ByRef Cu As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef PILE_MAT As Integer, ByRef LbyD As Double) As Double
+        Public Function Pile_Adhesion(ByRef Cu As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PILE_MAT As Integer, ByRef LbyD As Double) As Double
             Dim LOW_D, HIGH_D, LocVal, DD As Double
             ' The conversion is applied to a copy, so the caller's Cu is left unchanged.
             Dim CuAD As Double = Cu

@@ -5,7 +5,7 @@ Module MOD_PIleAnalysisProfile
         Public PileInstallMethods As New List(Of Integer)
         Public H As Helical_Analysis_Settings
 
-        Sub New(ByRef MyI As ProjectInformation)
+        Sub New(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             H = New Helical_Analysis_Settings(MyI)
 
         End Sub
@@ -27,7 +27,7 @@ Module MOD_PIleAnalysisProfile
         ''' drilled, caisson and CFA all list install type 1, so type 1 always resolves to the
         ''' drilled profile.
         ''' </summary>
-        Sub SetDefaultProfiles(ByRef P As List(Of PileAnalysisProfile), ByRef MyI As ProjectInformation)
+        Sub SetDefaultProfiles(ByRef P As List(Of PileAnalysisProfile), ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             P.Clear()
             P.Add(AddDrilledMethod(MyI))
             P.Add(AddCaissonMethod(MyI))
@@ -36,7 +36,7 @@ Module MOD_PIleAnalysisProfile
             P.Add(AddDrivenMethod(MyI))
         End Sub
 
-        Function AddDrilledMethod(ByRef MyI As ProjectInformation) As PileAnalysisProfile
+        Function AddDrilledMethod(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As PileAnalysisProfile
             Dim PAP = New PileAnalysisProfile(MyI)
             PAP.H.ApplyRecommendedNHmethods(PAP.H, False, 1)
             PAP.Name = "Drilled pile methods"
@@ -49,7 +49,7 @@ Module MOD_PIleAnalysisProfile
             PAP.H.PerformSettlementAnalysis = True
             Return PAP
         End Function
-        Function AddCaissonMethod(ByRef MyI As ProjectInformation) As PileAnalysisProfile
+        Function AddCaissonMethod(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As PileAnalysisProfile
             Dim PAP = New PileAnalysisProfile(MyI)
             PAP.H.ApplyRecommendedNHmethods(PAP.H, False, 3)
             PAP.Name = "Caisson pile methods"
@@ -61,7 +61,7 @@ Module MOD_PIleAnalysisProfile
             Return PAP
         End Function
 
-        Function AddCFAMethod(ByRef MyI As ProjectInformation) As PileAnalysisProfile
+        Function AddCFAMethod(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As PileAnalysisProfile
             Dim PAP = New PileAnalysisProfile(MyI)
             PAP.H.ApplyRecommendedNHmethods(PAP.H, False, 5)
             PAP.Name = "CFA pile methods"
@@ -73,7 +73,7 @@ Module MOD_PIleAnalysisProfile
             Return PAP
         End Function
 
-        Function AddDrivenMethod(ByRef MyI As ProjectInformation) As PileAnalysisProfile
+        Function AddDrivenMethod(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As PileAnalysisProfile
             Dim PAP = New PileAnalysisProfile(MyI)
             PAP.H.ApplyRecommendedNHmethods(PAP.H, False, 2)
             PAP.Name = "Driven pile methods"
@@ -85,7 +85,7 @@ Module MOD_PIleAnalysisProfile
             Return PAP
         End Function
 
-        Function AddDrilledInDispMethod(ByRef MyI As ProjectInformation) As PileAnalysisProfile
+        Function AddDrilledInDispMethod(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As PileAnalysisProfile
             Dim PAP = New PileAnalysisProfile(MyI)
             PAP.H.ApplyRecommendedNHmethods(PAP.H, False, 6)
             PAP.Name = "Drilled-in-displacement pile methods"

@@ -9,7 +9,7 @@ Partial Module MOD_PileClass
         ''' Draws cap shear twice: first with every value negated, then as stored. The two outlines
         ''' mirror each other across the axis, and each pass draws its own min and max labels.
         ''' </summary>
-        Sub Draw_PileCap_Shear(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Sub Draw_PileCap_Shear(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the shaers at top and bottom of pile cap
             '--------------------------------------------------------------------
@@ -73,7 +73,7 @@ Partial Module MOD_PileClass
 Err_:
         End Sub
 
-        Sub Draw_Pile_LateralSoilReactions(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Sub Draw_Pile_LateralSoilReactions(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the lateral soil reactions along the pile
             '--------------------------------------------------------------------
@@ -108,7 +108,7 @@ Err_:
 Err_:
         End Sub
 
-        Sub Draw_Pile_AxialLoadDistribution(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptShowCap As Boolean)
+        Sub Draw_Pile_AxialLoadDistribution(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptShowCap As Boolean)
             '--------------------------------------------------------------------
             'This subroutine plot the distribution of axial load
             '--------------------------------------------------------------------
@@ -139,7 +139,7 @@ Err_:
 Err_:
         End Sub
 
-        Sub Draw_Pile_LateralDisplacements(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Sub Draw_Pile_LateralDisplacements(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the lateral displacements of the pile
             '--------------------------------------------------------------------
@@ -176,7 +176,7 @@ Err_:
 Err_:
         End Sub
 
-        Sub Draw_Pile_VerticalDisplacement(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Sub Draw_Pile_VerticalDisplacement(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the vertical displacements of the pile
             '--------------------------------------------------------------------
@@ -200,7 +200,7 @@ Err_:
 Err_:
         End Sub
 
-        Sub Draw_Pile_LateralRotations(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Sub Draw_Pile_LateralRotations(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the rotations of the pile
             '--------------------------------------------------------------------
@@ -239,7 +239,7 @@ Err_:
 Err_:
         End Sub
 
-        Sub Draw_Pile_SideShear(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double)
+        Sub Draw_Pile_SideShear(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double)
             '--------------------------------------------------------------------
             'This subroutine plot the shear force of the pile
             '--------------------------------------------------------------------
@@ -262,7 +262,7 @@ Err_:
 Err_:
         End Sub
 
-        Sub Draw_Pile_SuOrC(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double)
+        Sub Draw_Pile_SuOrC(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double)
             '--------------------------------------------------------------------
             'This subroutine plot the Su or c values along the pile
             '--------------------------------------------------------------------
@@ -286,7 +286,7 @@ Err_:
 Err_:
         End Sub
 
-        Sub Draw_Pile_WatePressures(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Sub Draw_Pile_WatePressures(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the Pore Pressures of the groundwater level
             '--------------------------------------------------------------------
@@ -309,7 +309,7 @@ Err_:
             '--------------------------------------------------------------------
 Err_:
         End Sub
-        Sub Draw_Pile_LateralWaveLoads(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Sub Draw_Pile_LateralWaveLoads(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the lateral wave loads on the pile
             '--------------------------------------------------------------------
@@ -346,7 +346,7 @@ Err_:
             '--------------------------------------------------------------------
 Err_:
         End Sub
-        Sub Draw_Pile_LateralFlowLoads(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
+        Sub Draw_Pile_LateralFlowLoads(ByRef g As System.Drawing.Graphics, ByVal MyN As Integer, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, ByRef Offset As Double, ByRef OptAxisType As Integer)
             '--------------------------------------------------------------------
             'This subroutine plot the lateral flow loads on the pile
             '--------------------------------------------------------------------
@@ -392,7 +392,7 @@ Err_:
         ''' differ and stays continuous when they match. VALI sets how many stations are drawn, so
         ''' VALJ, W.X and W.Z each need at least that many entries.
         ''' </summary>
-        Sub Draw_Along_Points(ByRef g As System.Drawing.Graphics, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, MyUnit As String, ByRef OptTypeValSwitch As Boolean, ByRef Show_MinMaxB As Boolean)
+        Sub Draw_Along_Points(ByRef g As System.Drawing.Graphics, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, MyUnit As String, ByRef OptTypeValSwitch As Boolean, ByRef Show_MinMaxB As Boolean)
             '--------------------------------------------------------------------
             'This subroutine plot the pile
             '--------------------------------------------------------------------
@@ -483,7 +483,7 @@ Err_:
         ''' Same outline as Draw_Along_Points, except that values shift points only along screen X.
         ''' Every point keeps the screen row of its station, whatever the pile incline.
         ''' </summary>
-        Sub Draw_Along_Points_Perp(ByRef g As System.Drawing.Graphics, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, MyUnit As String, ByRef OptTypeValSwitch As Boolean, ByRef Show_MinMaxB As Boolean)
+        Sub Draw_Along_Points_Perp(ByRef g As System.Drawing.Graphics, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, MyUnit As String, ByRef OptTypeValSwitch As Boolean, ByRef Show_MinMaxB As Boolean)
             '--------------------------------------------------------------------
             'This subroutine plot the pile
             '--------------------------------------------------------------------

@@ -19,7 +19,7 @@ Partial Module MOD_PileClass
         ''' axis by value*SCLDraw pixels. Offset is in model units and shifts the whole diagram by
         ''' Offset*Scale.
         ''' </summary>
-        Sub Draw_Along_Points(ByRef g As Graphics, ByRef W As StressPoint, ByVal MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, MyUnit As String, ByRef OptTypeValSwitch As Boolean, ByRef Show_MinMaxB As Boolean, OptFill As Boolean)
+        Sub Draw_Along_Points(ByRef g As Graphics, ByRef W As StressPoint, ByVal MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, MyUnit As String, ByRef OptTypeValSwitch As Boolean, ByRef Show_MinMaxB As Boolean, OptFill As Boolean)
             Dim MyFont As New Font("Arial", 8, FontStyle.Regular)
             '................disegna i diagrammi
             Dim i As Integer, Nsteps As Integer
@@ -103,7 +103,7 @@ Partial Module MOD_PileClass
         ''' Labels peaks, jumps and ends like PlotValuesLocalMaximaMin, but shifts labels along
         ''' screen x only by value*SCLDraw. Y stays on the axis, not on the rotated perpendicular.
         ''' </summary>
-        Public Shared Sub PlotValuesLocalMaximaMin_Perp(ByRef g As Graphics, ByRef W As StressPoint, MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, ByRef MyUnit As String, ByRef OptTypeValSwitch As Boolean)
+        Public Shared Sub PlotValuesLocalMaximaMin_Perp(ByRef g As Graphics, ByRef W As StressPoint, MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, ByRef MyUnit As String, ByRef OptTypeValSwitch As Boolean)
 
             Dim ScaleX As Double = MyG.ScaleX
             Dim ScaleY As Double = MyG.ScaleY
@@ -202,7 +202,7 @@ Partial Module MOD_PileClass
         ''' Math.Round takes iR only from 0 to 15; outside that the first label throws, the Catch
         ''' swallows it, and no labels are drawn.
         ''' </summary>
-        Sub PlotValuesLocalMaximaMin(ByRef g As Graphics, ByRef W As StressPoint, MyG As GraphSetting, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, ByRef MyUnit As String, ByRef OptTypeValSwitch As Boolean)
+        Sub PlotValuesLocalMaximaMin(ByRef g As Graphics, ByRef W As StressPoint, MyG As GraphDrawing2.GraphSettings, ByVal SCLDraw As Double, ByVal Xo As Double, ByVal Yo As Double, ByRef MyFillBrush As SolidBrush, MyPen As Pen, ByRef Offset As Double, ByRef VALI() As Double, ByRef VALJ() As Double, ByVal iR As Integer, ByRef MyUnit As String, ByRef OptTypeValSwitch As Boolean)
 
             Dim ScaleX As Double = MyG.ScaleX
             Dim ScaleY As Double = MyG.ScaleY

@@ -2,7 +2,7 @@ Partial Module MOD_PileClass
     Partial Public Class Pile
 
         Public Sub DrawCylinder(ByRef g As Graphics, ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer,
-               ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByRef MyFont As Font, ByRef SCLdraw As Double,
+               ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyFont As Font, ByRef SCLdraw As Double,
                ByVal TranLevel As Integer, ByRef OptShowInTension As Boolean)
             'DOES THE ACTUAL CALCULATIONS SCALING, ETC
             Dim I As Integer, p1() As PointF, p2() As PointF
@@ -125,7 +125,7 @@ Partial Module MOD_PileClass
         ''' point Lfree along the axis. Nothing is drawn when the force rounds to 0 or less at 3
         ''' decimals, as with 0.0004.
         ''' </summary>
-        Public Sub DrawShaftCapNoteGEOnh(ByRef g As Graphics, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByRef MyFont As Font, ByRef SCLdraw As Double, ByVal TranLevel As Integer, ByRef OptShowInTension As Boolean, ByRef MyTB As Helical_Anchor, ByVal OptShowCylinderB As Boolean)
+        Public Sub DrawShaftCapNoteGEOnh(ByRef g As Graphics, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyFont As Font, ByRef SCLdraw As Double, ByVal TranLevel As Integer, ByRef OptShowInTension As Boolean, ByRef MyTB As Helical_Anchor, ByVal OptShowCylinderB As Boolean)
 
             Dim Scx As Double, Scy As Double, DX1 As Integer, DX2 As Integer, DY1 As Integer, DY2 As Integer
             Dim J1 As Integer, J2 As Integer, Xmin As Double, Ymin As Double
@@ -180,7 +180,7 @@ Partial Module MOD_PileClass
         ''' the deepest plate counted in the cylinder. OptShowCylinderB selects the cylinder-method
         ''' shaft force, and its tension value is used when OptShowInTension is set.
         ''' </summary>
-        Public Sub DrawShaftCapNoteGEO(ByRef g As Graphics, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByRef MyFont As Font, ByRef SCLdraw As Double, ByVal TranLevel As Integer, ByRef OptShowInTension As Boolean, ByRef MyTB As Helical_Anchor, ByVal OptShowCylinderB As Boolean)
+        Public Sub DrawShaftCapNoteGEO(ByRef g As Graphics, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyFont As Font, ByRef SCLdraw As Double, ByVal TranLevel As Integer, ByRef OptShowInTension As Boolean, ByRef MyTB As Helical_Anchor, ByVal OptShowCylinderB As Boolean)
 
             Dim Scx As Double, Scy As Double, DX1 As Integer, DX2 As Integer, DY1 As Integer, DY2 As Integer
             Dim J1 As Integer, J2 As Integer, Xmin As Double, Ymin As Double
@@ -239,7 +239,7 @@ Partial Module MOD_PileClass
         ''' with results whose TlossSteel for the stage is above 0.
         ''' </summary>
         Public Sub DrawCorrosion(ByRef g As Graphics, ByVal MyTB As Helical_Anchor, ByVal MyStage As Integer,
-                                ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation,
+                                ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2,
                                 ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean,
                                 ByRef ResultOptionB As Integer, ByRef MyFont As Font)
             Dim Scx As Double, Scy As Double, DX1 As Integer, DX2 As Integer, DY1 As Integer, DY2 As Integer
@@ -313,7 +313,7 @@ Partial Module MOD_PileClass
         ''' plain shaft force is shown.
         ''' </summary>
         Public Sub ControlResultDrawingsCylinderNH(ByRef g As Graphics, ByVal MyTB As Helical_Anchor, ByVal MyStage As Integer,
-                                ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation,
+                                ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2,
                                 ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef MyFont As Font, ByRef SCLdraw As Double, ByRef DS As DesignSection,
                                 ByRef Show_ResultTensionB As Boolean, ByRef Show_ResultCylinderB As Boolean, ByRef Show_ResultPlatesB As Boolean)
 
@@ -365,7 +365,7 @@ Partial Module MOD_PileClass
         ''' LOCAL_ variables, so the ByRef inputs are left unchanged.
         ''' </summary>
         Public Sub ControlResultDrawingsCylinder(ByRef g As Graphics, ByVal MyTB As Helical_Anchor, ByVal MyStage As Integer,
-                                ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation,
+                                ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2,
                                 ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean,
                                 ByRef MyFont As Font, ByRef SCLdraw As Double, ByRef DS As DesignSection,
                                 ByRef Show_ResultTensionB As Boolean, ByRef Show_ResultCylinderB As Boolean, ByRef Show_ResultPlatesB As Boolean)
@@ -482,7 +482,7 @@ Partial Module MOD_PileClass
         ''' design section is calculated, since OptFoundSideArrow stays True.
         ''' </summary>
         Public Sub ControlResultDrawingsPlatesNH(ByRef g As Graphics, ByVal MyTB As Helical_Anchor, ByVal MyStage As Integer,
-                                ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation,
+                                ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2,
                                     ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef MyFont As Font, ByRef SCLdraw As Double, ByRef DS As DesignSection, ByRef Show_ResultTensionB As Boolean, ByRef Show_ResultCylinderB As Boolean, ByRef Show_ResultPlatesB As Boolean)
 
             Dim OptShowInTension As Boolean = Show_ResultTensionB

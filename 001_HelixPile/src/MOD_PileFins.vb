@@ -182,7 +182,7 @@ Module MOD_PileFins
         ''' <summary>
         ''' Takes the pile perimeter PER directly instead of building it from a diameter.
         ''' </summary>
-        Public Function ReturnPerimeterFullNH(ByRef PER As Double, ByRef dFIN As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function ReturnPerimeterFullNH(ByRef PER As Double, ByRef dFIN As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'dp is already in geometric units (i.e. dx conversion)
             Dim Res As Double = PER
             Select Case SECTION_TYPE
@@ -198,7 +198,7 @@ Module MOD_PileFins
         ''' diameter and scales Bf and t by MyI.ConvDX. With fewer than 2 plates it returns the bare
         ''' perimeter.
         ''' </summary>
-        Public Function ReturnPerimeterArroundFinsNH(ByRef PER As Double, ByRef dFIN As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function ReturnPerimeterArroundFinsNH(ByRef PER As Double, ByRef dFIN As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'Return the length of the perimeter around the fins
             If NPLATES < 2 Then Return PER
             Dim Res As Double
@@ -388,7 +388,7 @@ Module MOD_PileFins
         ''' origin for pile inclination, and only then moved to PileX, PileZ, so the rotation pivots
         ''' on the pile head.
         ''' </summary>
-        Function GenerateDrawNodesPileNH(ByRef PileNodes As List(Of Node3D), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As MODprojectInfo.ProjectInformation, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodesPileNH(ByRef PileNodes As List(Of Node3D), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
             'this sub also generate the split points of the PileNodes
             Dim NodesFIN As List(Of Node3D)
             NodesFIN = GenerateDrawNodePositionsNHfull(PileNodes, MyI, LSTART, LOCAL_PILE_ROT_RAD)
@@ -424,7 +424,7 @@ Module MOD_PileFins
         ''' Builds the fin outline in local pile coordinates: X across the fin and Y along the pile.
         ''' Returns Nothing for a user profile with fewer than two points.
         ''' </summary>
-        Function GenerateDrawNodePositionsNHfull(ByRef PileNodes As List(Of Node3D), ByRef MyI As MODprojectInfo.ProjectInformation, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodePositionsNHfull(ByRef PileNodes As List(Of Node3D), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
             'this sub also generate the split points of the PileNodes
             Dim NodesFIN As New List(Of Node3D)
             Select Case PROFILE_TYPE
@@ -509,7 +509,7 @@ Module MOD_PileFins
         ''' two points for a rectangle, or the user points without closing to the axis. The result
         ''' is an open line.
         ''' </summary>
-        Function GenerateDrawNodePositionsNHEndPlate(ByRef PileNodes As List(Of Node3D), ByRef MyI As MODprojectInfo.ProjectInformation, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodePositionsNHEndPlate(ByRef PileNodes As List(Of Node3D), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
             'this sub also generate the split points of the PileNodes
             Dim NodesFIN As New List(Of Node3D)
             Select Case PROFILE_TYPE
@@ -583,7 +583,7 @@ Module MOD_PileFins
         ''' order: squeeze X by the cosine of the rotation, rotate for pile inclination, widen into
         ''' a band, and shift to PileX, PileZ last.
         ''' </summary>
-        Function GenerateDrawNodesPileTFlangeExact(ByRef PileNodes As List(Of Node3D), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyF As PileFinConfiguration, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodesPileTFlangeExact(ByRef PileNodes As List(Of Node3D), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyF As PileFinConfiguration, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
             'this sub also generate the split points of the PileNodes
             Dim NodesFIN As List(Of Node3D)
             'for tflanges the origin should be at pile wall and in a direct coord system (positive = Down)
@@ -651,7 +651,7 @@ Module MOD_PileFins
         ''' Flange variant: a rectangle Bf wide centred on X = 0, or the user points as given. An
         ''' empty PT gives an empty list, not Nothing.
         ''' </summary>
-        Function GenerateDrawNodePositionsNHfullFlange(ByRef PileNodes As List(Of Node3D), ByRef MyI As MODprojectInfo.ProjectInformation, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodePositionsNHfullFlange(ByRef PileNodes As List(Of Node3D), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
             'this sub also generate the split points of the PileNodes
             Dim NodesFIN As New List(Of Node3D)
             Select Case PROFILE_TYPE
@@ -725,7 +725,7 @@ Module MOD_PileFins
         ''' Uses the same transform order as GenerateDrawNodesPileNH: squeeze X, rotate for
         ''' inclination, then translate.
         ''' </summary>
-        Function GenerateDrawNodePositionsHelicalFull(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef ANGLE_PILE_VRAD As Double, ByRef PILEZ As Double, ByRef PILEX As Double, ByRef LSTART As Double, ByRef DMAIN As Double, ByVal FIN_ROTATION_RAD As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodePositionsHelicalFull(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ANGLE_PILE_VRAD As Double, ByRef PILEZ As Double, ByRef PILEX As Double, ByRef LSTART As Double, ByRef DMAIN As Double, ByVal FIN_ROTATION_RAD As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
             'this sub also generate the split points of the PileNodes
             Dim NodesFIN As List(Of Node3D)
             NodesFIN = GenerateDrawNodePositionsHelical(LEXT, Dext, MyI, LSTART, DMAIN)
@@ -758,7 +758,7 @@ Module MOD_PileFins
         ''' Builds the helical plate outline with Y already negative downward and shifted by LSTART,
         ''' so no later flip is needed.
         ''' </summary>
-        Function GenerateDrawNodePositionsHelical(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef LSTART As Double, ByRef Dmain As Double) As List(Of Node3D)
+        Function GenerateDrawNodePositionsHelical(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, ByRef Dmain As Double) As List(Of Node3D)
             Dim NodesFIN As New List(Of Node3D)
 
             Select Case PROFILE_TYPE
@@ -813,7 +813,7 @@ Module MOD_PileFins
         ''' LFINS and L are parallel: entry i of LFINS is the start of config L(i), so L needs at
         ''' least as many items. Returns the first fin whose span, ends included, holds LPOS, or -1.
         ''' </summary>
-        Shared Function ReturnFinConfigIndexAtLength(ByRef LFINS As List(Of Double), ByRef L As List(Of PileFinConfiguration), ByRef LPOS As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Integer
+        Shared Function ReturnFinConfigIndexAtLength(ByRef LFINS As List(Of Double), ByRef L As List(Of PileFinConfiguration), ByRef LPOS As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Integer
             Dim id As Integer = -1
             For Each dta As Double In LFINS
                 id += 1
@@ -889,7 +889,7 @@ Module MOD_PileFins
         ''' The first index picks the field and the second the entry. Entry 0 holds the headers, so
         ''' each field has PT.Count + 1 entries.
         ''' </summary>
-        Function GenerateUserPTtable(ByRef MyI As MODprojectInfo.ProjectInformation) As String(,)
+        Function GenerateUserPTtable(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
             Dim NitemPT As Integer = PT.Count
             Dim res(2, NitemPT) As String
             Dim cnt As Integer = 0
@@ -986,7 +986,7 @@ Module MOD_PileFins
         ''' names are looked up in Project3D.PileFinConfigs, and an unresolved tag shows "Not
         ''' found".
         ''' </summary>
-        Public Shared Function GenerateTable(ByRef L As List(Of PileFinArrangement), ByRef MyI As MODprojectInfo.ProjectInformation) As String(,)
+        Public Shared Function GenerateTable(ByRef L As List(Of PileFinArrangement), ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
             Dim maxIT As String = L.Count
             Dim ColWP(4, maxIT) As String
             Dim cnt As Integer = 0

@@ -30,7 +30,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' soil-record adjustments and design shear must be set in the order below before the
         ''' capacities read them.
         ''' </summary>
-        Public Sub SetAllStressPoints(ByRef P3 As Project3D_Deep, MyN As Integer, MyB As MOD_BoringClass.Boring, nF As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef DS As DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, ByRef STRP As StressPoint, FS_Shaft As Double, FS_Bearing As Double, ByRef MyXL As MyXML_Result, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptionLimitSVEtoTopOfPile As Boolean, Optional IsExaminingTorque As Boolean = False)
+        Public Sub SetAllStressPoints(ByRef P3 As Project3D_Deep, MyN As Integer, MyB As MOD_BoringClass.Boring, nF As Integer, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, ByRef STRP As StressPoint, FS_Shaft As Double, FS_Bearing As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults, OptionLimitSVEtoTopOfPile As Boolean, Optional IsExaminingTorque As Boolean = False)
             Dim tempDshaft, tmpQpile, tmpQpileArea, MytmpFS, tmpQdirect, tmpFSDIRECT, Pall_min, PULT_min As Double
             Dim PallCYL_min, PallIND_min, PultCYL_min, PultIND_min, PD, PDult, RoundT, tmpFShelix As Double
             Dim hplate, HeliA As Double

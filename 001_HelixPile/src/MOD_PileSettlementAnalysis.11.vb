@@ -9,7 +9,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub SetStressPointBasicProperties(ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring, ByVal nF As Integer,
                                            ByRef MyU As Integer,
-                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection,
+                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
                                            ByRef UseSoilBonds As Boolean,
                                            ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                            ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal ishelical As Boolean, ByRef HP As MOD_Helical.Helical_Pile, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults,
@@ -189,7 +189,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub DrilledPile_AdjustSideForBonds(ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring, ByVal nF As Integer,
                                            ByRef MyU As Integer,
-                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection,
+                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
                                            ByRef UseSoilBonds As Boolean,
                                            ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                            ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile)
@@ -376,7 +376,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' KhLat, for example 70 × 0.8 = 56.
         ''' </summary>
         Public Sub SetStressPointSHeffect(ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring,
-                                    ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection,
+                                    ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
                                     ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                     ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal ishelical As Boolean, ByRef SPTindex As Integer, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef DCPindex As Integer)
             '*ADJUST LATERAL EARTH PRESSURE AT EVERY POINT ALONG PILE BASED UPON HYPERBOLCI SHAPE FUNCTION

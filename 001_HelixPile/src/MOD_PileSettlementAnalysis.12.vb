@@ -18,7 +18,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' cohesion, then Su and E, then RQD in rock, then OCR. The Su pass relies on FR values
         ''' written by the friction pass, so the passes must stay in this order.
         ''' </summary>
-        Public Sub AdjustStressPointsFromSPTrecord(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MySPT As SPT_Record, ByRef tempUserCode As General_SoilCode, ByRef STRP As StressPoint, ByRef EQ_TYPE As Integer, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults)
+        Public Sub AdjustStressPointsFromSPTrecord(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MySPT As SPT_Record, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As StressPoint, ByRef EQ_TYPE As Integer, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults)
             ' When friction, E and Su estimation are all off, the RQD and OCR passes below are
             ' skipped as well, even if their own flags are set.
             If HA.SoilFrictionFromSPT < 1 And Not HA.Soil_EstimateE_FromSPT And Not HA.Soil_EstimateSu_FromSPT Then Exit Sub
@@ -118,7 +118,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Picks the CPT shaft method by MyMethodSide (1 to 7). Any other value leaves STRP
         ''' unchanged.
         ''' </summary>
-        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef MyMethodSide As Integer, ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As General_SoilCode, ByRef STRP As StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef IsPlugged As Boolean, Optional IsInnerSkinFriction As Boolean = False, Optional IsServiceValue As Boolean = False)
+        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef MyMethodSide As Integer, ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef IsPlugged As Boolean, Optional IsInnerSkinFriction As Boolean = False, Optional IsServiceValue As Boolean = False)
             Select Case MyMethodSide
                 Case 1
                     Call AdjustStressDesignShearCPT_LPCmethod(MyN1, DS, MyCPT, tempUserCode, STRP) 'modify design Shear for soil E,c with CPT
@@ -143,7 +143,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' DCP version of the SPT update. Friction, Su and E are done in one pass per point, so Su
         ''' sees the FR just written for that same point.
         ''' </summary>
-        Public Sub AdjustStressPointsFromDCPrecord(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyDCP As DCP_Record, ByRef tempUserCode As General_SoilCode, ByRef STRP As StressPoint, ByRef EQ_TYPE As Integer, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults)
+        Public Sub AdjustStressPointsFromDCPrecord(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyDCP As DCP_Record, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As StressPoint, ByRef EQ_TYPE As Integer, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults)
             If HA.SoilFrictionFromSPT < 1 And Not HA.Soil_EstimateE_FromSPT And Not HA.Soil_EstimateSu_FromSPT Then Exit Sub
 
             Dim j1 As Integer
@@ -209,7 +209,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Returns the NonHelicalIndex of the first section in HP.Li that contains the point. If
         ''' none contains it, the result is 0.
         ''' </summary>
-        Public Function setNHsectionIDS(ByRef SP As StressPoint, ByRef i As Integer, ByRef ProjectInfo As ProjectInformation, ByRef HP As Helical_Pile)
+        Public Function setNHsectionIDS(ByRef SP As StressPoint, ByRef i As Integer, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef HP As Helical_Pile)
             Dim y As Double = StressPointDistanceFromStart(i, SP)
             Dim j As Integer
             Dim iL1 As Integer
@@ -229,7 +229,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' 4 and y = 3 give 0.25. If no section contains y, section 0 is used, which can give a
         ''' value outside 0 to 1.
         ''' </summary>
-        Public Function setPercentagesL(ByRef SP As StressPoint, ByRef i As Integer, ByRef ProjectInfo As ProjectInformation, ByRef HP As Helical_Pile)
+        Public Function setPercentagesL(ByRef SP As StressPoint, ByRef i As Integer, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef HP As Helical_Pile)
             Dim y As Double = StressPointDistanceFromStart(i, SP)
             Dim j As Integer
             Dim iL1 As Integer
@@ -249,7 +249,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Returns the index in HP.Li of the first section containing the point, or 0 if none
         ''' contains it.
         ''' </summary>
-        Public Function setLid(ByRef SP As StressPoint, ByRef i As Integer, ByVal isPlugged As Boolean, ByRef ProjectInfo As ProjectInformation, ByRef HP As Helical_Pile)
+        Public Function setLid(ByRef SP As StressPoint, ByRef i As Integer, ByVal isPlugged As Boolean, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef HP As Helical_Pile)
             Dim y As Double = StressPointDistanceFromStart(i, SP)
             Dim j As Integer
             Dim iL1 As Integer
@@ -266,7 +266,7 @@ Partial Module MOD_PileSettlementAnalysis
             Return j
 
         End Function
-        Public Function setPerimeterNH(ByRef SP As StressPoint, ByRef i As Integer, ByRef ProjectInfo As ProjectInformation, ByRef HP As Helical_Pile)
+        Public Function setPerimeterNH(ByRef SP As StressPoint, ByRef i As Integer, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef HP As Helical_Pile)
             Dim y As Double = StressPointDistanceFromStart(i, SP)
             Dim j As Integer
             Dim iL1 As Integer
@@ -297,7 +297,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Function
 
 
-        Public Function setOmegaNH(ByRef SP As StressPoint, ByRef i As Integer, ByRef ProjectInfo As ProjectInformation, ByRef HP As Helical_Pile)
+        Public Function setOmegaNH(ByRef SP As StressPoint, ByRef i As Integer, ByRef ProjectInfo As ProjectInfoHelper.ProjectInfo2, ByRef HP As Helical_Pile)
             Dim y As Double = StressPointDistanceFromStart(i, SP)
             Dim j As Integer
             Dim iL1 As Integer

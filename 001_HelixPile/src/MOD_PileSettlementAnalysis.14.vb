@@ -11,7 +11,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' each stress point of stage MyN. It also writes the equations used into MyXL and appends
         ''' to tempECHO. STRP is changed in place.
         ''' </summary>
-        Sub SetStressPointDesignShear(ByRef MyN As Integer, ByRef STRP As StressPoint, ByRef UseSoilBonds As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As MyXML_Result, ByRef HP As Helical_Pile)
+        Sub SetStressPointDesignShear(ByRef MyN As Integer, ByRef STRP As StressPoint, ByRef UseSoilBonds As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile)
 
             Dim a As Integer
             Dim UBstr As Integer
@@ -388,7 +388,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' non-redundant and the first soil code has the option set. Each call multiplies again, so
         ''' the factor compounds if this runs twice on the same STRP.
         ''' </summary>
-        Sub AdjustDesignShearForNonRedundantPiles(ByRef MyN As Integer, ByRef STRP As StressPoint, ByRef HP As Helical_Pile, ByRef tempUserCode As General_SoilCode, ByRef MyXL As MyXML_Result)
+        Sub AdjustDesignShearForNonRedundantPiles(ByRef MyN As Integer, ByRef STRP As StressPoint, ByRef HP As Helical_Pile, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyXL As FormulaFormatting.FractionBuilder)
             If HP.IsNotRedundant = False Then Exit Sub
             If tempUserCode.S(0).HasAdditionalPHIforNonRedundantPiles = False Then Exit Sub
 

@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Points without a value keep what earlier methods set. One value fills the shaft, torque
         ''' and cylinder arrays, so they always agree at overridden points.
         ''' </summary>
-        Public Sub SetStressPointDesignShearTexasCone(ByRef MyN As Integer, ByRef STRP As StressPoint, ByRef DS As DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As MyXML_Result, ByRef HP As Helical_Pile, ByRef SPT As SPT_Record)
+        Public Sub SetStressPointDesignShearTexasCone(ByRef MyN As Integer, ByRef STRP As StressPoint, ByRef DS As DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef SPT As SPT_Record)
             Dim YSurface As Double = Y_Surface(MyN, HP.X, DS.Stages(MyN))
             MyXL.Add_SimpleText("Texas DOT methods used for shaft resistance in conjunction with Texas Cone SPT.")
             MyXL.Add_SimpleText("These will override previous calculations where an SPT value can be obtained.")
@@ -59,7 +59,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Same flow as the plain Texas cone method, but RQD at the same depth and the
         ''' ForceHardShale setting are also passed to the side shear calculation.
         ''' </summary>
-        Public Sub SetStressPointDesignShearTexasConeSalman(ByRef MyN As Integer, ByRef STRP As StressPoint, ByRef DS As DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As MyXML_Result, ByRef HP As Helical_Pile, ByRef SPT As SPT_Record)
+        Public Sub SetStressPointDesignShearTexasConeSalman(ByRef MyN As Integer, ByRef STRP As StressPoint, ByRef DS As DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef SPT As SPT_Record)
             Dim YSurface As Double = Y_Surface(MyN, HP.X, DS.Stages(MyN))
             MyXL.Add_SimpleText("Texas DOT method, modified by Salman 2021 used for shaft resistance in conjunction with Texas Cone SPT.")
             MyXL.Add_SimpleText("These will override previous calculations where an SPT value can be obtained.")
@@ -106,7 +106,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Same flow again, adding recovery at depth and the rock qu and TCP limit settings.
         ''' </summary>
-        Public Sub SetStressPointDesignShearTexasConeSalman2024(ByRef MyN As Integer, ByRef STRP As StressPoint, ByRef DS As DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As MyXML_Result, ByRef HP As Helical_Pile, ByRef SPT As SPT_Record)
+        Public Sub SetStressPointDesignShearTexasConeSalman2024(ByRef MyN As Integer, ByRef STRP As StressPoint, ByRef DS As DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef SPT As SPT_Record)
             Dim YSurface As Double = Y_Surface(MyN, HP.X, DS.Stages(MyN))
             MyXL.Add_SimpleText("Texas DOT method, modified by Salman 2021 used for shaft resistance in conjunction with Texas Cone SPT.")
             MyXL.Add_SimpleText("These will override previous calculations where an SPT value can be obtained.")
@@ -316,7 +316,7 @@ liGoodA:
         ''' Perimeter at point i, allowing for the fin configuration found at that length. The
         ''' lesser of the perimeter enclosing the fins and the perimeter traced around them is used.
         ''' </summary>
-        Public Function GetPerimeterForDfinsNH(ByRef MyPER As Double, ByRef LSTARTF As List(Of Double), ByRef MyFINS As List(Of PileFinConfiguration), ByRef MyI As ProjectInformation, ByRef SP As StressPoint, ByRef i As Integer)
+        Public Function GetPerimeterForDfinsNH(ByRef MyPER As Double, ByRef LSTARTF As List(Of Double), ByRef MyFINS As List(Of PileFinConfiguration), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef SP As StressPoint, ByRef i As Integer)
 
             Dim LAT As Double = StressPointDistanceFromStart(i, SP)
 

@@ -81,7 +81,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Passing DP = 0 yields the fin depth alone. The span start comes from the anchor's fin
         ''' arrangement.
         ''' </summary>
-        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As PileFinConfiguration, ByRef LPOS As Double, ByRef H As Helical_Anchor, ByRef MyI As ProjectInformation, ByRef DP As Double, ByRef LPILE As Double) As Double
+        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As PileFinConfiguration, ByRef LPOS As Double, ByRef H As Helical_Anchor, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DP As Double, ByRef LPILE As Double) As Double
 
             Dim lstartFIN As Double = H.MyFin.GetLstart(LPILE, 0)
             If lstartFIN >= 0 AndAlso (LPOS >= lstartFIN And LPOS <= lstartFIN + MyFIN.GetLength(MyI.ConvDX)) Then
@@ -96,7 +96,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Same as the overload above, but the span start comes from the given arrangement.
         ''' </summary>
-        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As PileFinConfiguration, ByRef LPOS As Double, ByRef MyA As PileFinArrangement, ByRef MyI As ProjectInformation, ByRef DP As Double, ByRef LPILE As Double) As Double
+        Public Function GetFinEffectiveDepthAtPosition(ByRef MyFIN As PileFinConfiguration, ByRef LPOS As Double, ByRef MyA As PileFinArrangement, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DP As Double, ByRef LPILE As Double) As Double
 
             Dim lstartFIN As Double = MyA.GetLstart(LPILE, 0)
             If lstartFIN >= 0 AndAlso (LPOS >= lstartFIN And LPOS <= lstartFIN + MyFIN.GetLength(MyI.ConvDX)) Then
@@ -246,7 +246,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Fills the plan widths xWidth and yWidth for non-helical piles, then widens them where
         ''' fins are present.
         ''' </summary>
-        Public Sub Set_XYwidthsStressPointsNH(ByRef SP As StressPoint, ByRef HP As Helical_Pile, ByRef MyI As ProjectInformation)
+        Public Sub Set_XYwidthsStressPointsNH(ByRef SP As StressPoint, ByRef HP As Helical_Pile, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
             Dim Hs As New List(Of Double)
             Dim Bs As New List(Of Double)
@@ -458,7 +458,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub Set_XYwidthsStressPointsStoneColumns(ByRef SP As StressPoint, ByRef HP As Helical_Pile, ByRef MyI As ProjectInformation)
+        Public Sub Set_XYwidthsStressPointsStoneColumns(ByRef SP As StressPoint, ByRef HP As Helical_Pile, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
             Dim Hs As New List(Of Double)
             Dim Bs As New List(Of Double)

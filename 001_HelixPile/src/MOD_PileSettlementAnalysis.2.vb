@@ -22,7 +22,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub CalculateSupportCapacitiesDepthAnalysis(ByRef DS As DesignSection, ByRef SP As Helical_Pile,
                                                    ByRef tempSoils As List(Of Soil),
-                                                   ByRef MyXL() As MyXML_Result,
+                                                   ByRef MyXL() As FormulaFormatting.FractionBuilder,
                                                    ByRef RES As HelicalPileResults, ByRef MyB As Boring, ByRef nStages As Integer,
                                                    ByRef HA As List(Of Helical_Analysis_Settings),
                                                    ByRef MyAxLoads As LoadGroup,
@@ -55,7 +55,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub CalculateCapacitiesBase(ByRef P3 As Project3D_Deep, ByRef DS As DesignSection,
                                        ByRef HP() As Helical_Anchor, ByRef MyB As Boring,
                                        ByRef MySoils As List(Of Soil),
-                                       ByRef MyXL() As MyXML_Result,
+                                       ByRef MyXL() As FormulaFormatting.FractionBuilder,
                                        ByRef SP As Helical_Pile,
                                        ByRef RES As HelicalPileResults, ByRef nST As Integer,
                                        ByRef HA As List(Of Helical_Analysis_Settings), ByVal OptionLimitSVEtoTopOfPile As Boolean, ByVal OptIncludeExternalRC As Boolean,
@@ -165,7 +165,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings,
                                                ByRef MyN As Integer, ByRef HP() As Helical_Anchor,
                                                ByRef MyB As Boring, ByRef MySoils As List(Of Soil),
-                                               ByRef MyXL As MyXML_Result,
+                                               ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                ByRef RES As HelicalPileResults, ByVal OptionLimitSVEtoTopOfPile As Boolean,
                                               Optional ByVal IsExaminingTorque As Boolean = False,
                                               Optional ByRef PRED_Axial As Double = 1, Optional ByRef PRED_SIDE As Double = 1)

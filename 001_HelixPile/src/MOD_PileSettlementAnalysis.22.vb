@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Q1T. Both are unit pressures multiplied by the plate area Ah, and the compression value
         ''' is returned.
         ''' </summary>
-        Public Function CalculatePlateCapGEO_ULT_DCP(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As Stage, ByRef GWT As GroundWaterStageData, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef DS1 As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As DCP_Record, ByRef SPTbearingAssume As SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As MyXML_Result, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As Project3D_Deep) As Double
+        Public Function CalculatePlateCapGEO_ULT_DCP(ByRef P As HelicPlateResults, ByRef MyN As Integer, ByRef ST As Stage, ByRef GWT As GroundWaterStageData, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As Helical_Pile, ByRef SPTrec As DCP_Record, ByRef SPTbearingAssume As SPT_Bearing_Analysis, ByRef Q1T As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As Helical_Analysis_Settings, ByRef P3 As Project3D_Deep) As Double
             Dim Out As Double
 
             ' Q1T is both an output by reference and the tension result, so it is cleared before
@@ -100,7 +100,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub LimitTensionToPercentOfVerticalEffectiveStress(ByRef p As HelicPlateResults,
                                                                   ByRef MyN As Integer,
                                                                   ByRef HA As Helical_Analysis_Settings,
-                                                                  ByRef MyXL As MyXML_Result)
+                                                                  ByRef MyXL As FormulaFormatting.FractionBuilder)
             Dim qu_cap As Double = p.V_SVE(MyN) * HA.PercentMaxUpliftSVE / 100
             MyXL.Add_SimpleText("Max bearing pressure set as percentage of vertical effective stress at plate:")
             MyXL.Add_SimpleEqual(GREEK_Sigma, "v.eff", Math.Round(p.V_SVE(MyN), Project3D.GeneralInfo.RoundF + 2), Project3D.GeneralInfo.UnitS)
@@ -127,7 +127,7 @@ Partial Module MOD_PileSettlementAnalysis
                                  Math.Round(p.CAPGEOULT_TENS(MyN), Project3D.GeneralInfo.RoundF),
                                  Project3D.GeneralInfo.UnitF)
         End Sub
-        Public Sub GetCPT_EslamiFellenius_DepthAboveAndBelowTip(ByRef CPTrec As CPTlog, ByRef P As HelicPlateResults, ByRef MyI As ProjectInformation, ByRef MyDepth As Double, ByRef MyDepthAbove As Double, ByRef MyDepthBelow As Double, ByRef HP As Helical_Pile)
+        Public Sub GetCPT_EslamiFellenius_DepthAboveAndBelowTip(ByRef CPTrec As CPTlog, ByRef P As HelicPlateResults, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyDepth As Double, ByRef MyDepthAbove As Double, ByRef MyDepthBelow As Double, ByRef HP As Helical_Pile)
             Dim D As Double = P.D * MyI.ConvDX
             Dim FACTOR As Double = 8
 
@@ -327,7 +327,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                   ByRef DS As DesignSection,
                                                   ByRef MyN As Integer,
                                                   ByRef MySoils As List(Of Soil),
-                                                  ByRef tempUserCode As General_SoilCode,
+                                                  ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                   ByRef HA As Helical_Analysis_Settings,
                                                   ByRef P3 As Project3D_Deep) As Double
 

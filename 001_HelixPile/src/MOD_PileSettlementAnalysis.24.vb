@@ -10,7 +10,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub PerformSettlementAnalysis_PlateModeNH(ByRef MyN As Integer,
                                                       ByRef DS1 As DesignSection,
-                                                      ByRef tempUserCode As General_SoilCode,
+                                                      ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                       ByRef MyB As Boring,
                                                       ByRef MySoils As List(Of Soil),
                                                       ByRef OptPerformTension As Boolean,
@@ -252,7 +252,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub PerformSettlementAnalysis_NonLinearPileSection(ByRef MyN As Integer,
                                                       ByRef DS1 As DesignSection,
-                                                      ByRef tempUserCode As General_SoilCode,
+                                                      ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                       ByRef MyB As Boring,
                                                       ByRef MySoils As List(Of Soil),
                                                       ByRef OptPerformTension As Boolean,
@@ -418,7 +418,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' tempL = 10 and ConvLD = 1 gives 200,000. A zero tempL gives an infinite or NaN result,
         ''' since the division is in Double.
         ''' </summary>
-        Public Shared Function Kaxial_NH(ByRef NH As Object, ByRef tempL As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef LoadType As Integer, Optional ByVal nonprismatic As Boolean = False, Optional ByVal rescalefactor As Single = 1) As Double
+        Public Shared Function Kaxial_NH(ByRef NH As Object, ByRef tempL As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LoadType As Integer, Optional ByVal nonprismatic As Boolean = False, Optional ByVal rescalefactor As Single = 1) As Double
             '*----------------------------------------------------*
             Dim currSection As MOD_ConcreteSections.ConcreteSection = New MOD_ConcreteSections.ConcreteSection
             'For nonprismatic piles, we should take into consideration the section transition area, in contrast with the point
@@ -448,7 +448,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Same clamping as Kaxial_NH, but returns EA itself without dividing by a length.
         ''' </summary>
-        Public Shared Function Get_EA(ByRef NH As Object, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef LoadType As Integer, Optional ByVal nonprismatic As Boolean = False, Optional ByVal rescalefactor As Single = 1, Optional ByVal SEC As MOD_ConcreteSections.ConcreteSection = Nothing) As Double
+        Public Shared Function Get_EA(ByRef NH As Object, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LoadType As Integer, Optional ByVal nonprismatic As Boolean = False, Optional ByVal rescalefactor As Single = 1, Optional ByVal SEC As SectionModule.ConcreteSection = Nothing) As Double
             '*----------------------------------------------------*
             Dim currSection As MOD_ConcreteSections.ConcreteSection = New MOD_ConcreteSections.ConcreteSection
             'For nonprismatic piles, we should take into consideration the section transition area, in contrast with the point

@@ -148,7 +148,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Function VerticalSoilSpringSettlement(ByRef PER As Double, ByRef Ps As Double, _
                                                ByRef Ds As Double, ByRef Us As Double, _
                                                ByRef G As Double, ByRef DL As Double, _
-                                               ByRef MyI As MODprojectInfo.ProjectInformation, _
+                                               ByRef MyI As ProjectInfoHelper.ProjectInfo2, _
                                                ByRef RATj As Double, _
                                                ByRef MyEXP As Double, ByRef SpringType As Integer) As Double
 
@@ -364,7 +364,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Function
         Private Function IntegrateStressPointsCylinderFriction(ByRef STRP As MOD_HelicalPileResults.StressPoint, _
                                                ByRef i1 As Integer, ByRef i2 As Integer, ByRef DL As Double, _
-                                               ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+                                               ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'This function is used to return the total area, where p = tf_cylinder
             DL = StressPointDistanceFromNodes(i1, i2, STRP)
             ' Uses the mean perimeter of the two cylinder diameters. Alpha is the taper angle from

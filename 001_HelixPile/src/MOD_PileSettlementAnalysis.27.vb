@@ -92,7 +92,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' curve scales y again, so each curve must be converted exactly once, after it is fully
         ''' built and combined. A curve whose y is Nothing is skipped.
         ''' </summary>
-        Public Sub PYresponseModifyYunit(ByRef PY As PYresponse, ByRef MyI As MODprojectInfo.ProjectInformation)
+        Public Sub PYresponseModifyYunit(ByRef PY As PYresponse, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             If PY.y Is Nothing Then
                 Exit Sub
 
@@ -106,7 +106,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
         End Sub
-        Private Sub SetPYresponse_ShaftFriction(ByRef PY As PYresponse, ByRef G As Double, ByRef PER As Double, ByRef DS As Double, ByRef mPlastic As Double, ByRef MyPult As Double, ByRef Ls As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef Dplate As Double, ByRef MyEXP As Double, ByRef ratJ As Double, ByRef SpringType As Integer)
+        Private Sub SetPYresponse_ShaftFriction(ByRef PY As PYresponse, ByRef G As Double, ByRef PER As Double, ByRef DS As Double, ByRef mPlastic As Double, ByRef MyPult As Double, ByRef Ls As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Dplate As Double, ByRef MyEXP As Double, ByRef ratJ As Double, ByRef SpringType As Integer)
 
             ' PY.P and PY.y must already share the same upper bound, and P(0) to P(N-1) must
             ' already hold the loads.
@@ -124,7 +124,7 @@ Partial Module MOD_PileSettlementAnalysis
             PY.P(PYnumber) = MyPult
 
         End Sub
-        Private Sub SetPYresponse_ShaftFriction(ByRef PY As PYresponse, ByRef G As Double, ByRef PER As Double, ByRef DS As Double, ByRef mPlastic As Double, ByRef MyPult As Double, ByRef Ls As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef Dplate As Double, ByRef MyEXP As Double, ByRef ratJ As Double, ByRef SpringType As Integer, ByRef UseSoftening As Boolean, ByRef SL As Soil, ByRef DpileDX As Double, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile)
+        Private Sub SetPYresponse_ShaftFriction(ByRef PY As PYresponse, ByRef G As Double, ByRef PER As Double, ByRef DS As Double, ByRef mPlastic As Double, ByRef MyPult As Double, ByRef Ls As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Dplate As Double, ByRef MyEXP As Double, ByRef ratJ As Double, ByRef SpringType As Integer, ByRef UseSoftening As Boolean, ByRef SL As Soil, ByRef DpileDX As Double, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile)
             Dim SpringApproach As Integer = 0
             Select Case HA.SettlementAnalysisCurves
                 Case MODsettlementAnalysis.SettlementShapeCurveMethods.PySpringApproach

@@ -190,7 +190,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
         End Sub
         Public Shared Function Kaxial_Shaft(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef L As Double, ByRef HA As Helical_Analysis_Settings,
-                                         ByRef MyI As ProjectInformation, ByRef OptIncludeCorrosion As Boolean,
+                                         ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptIncludeCorrosion As Boolean,
                                          ByRef OptIncludeAeff As Boolean,
                                          ByRef Lpos As Double, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults) As Double
 
@@ -311,7 +311,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Function
 
         Public Function Kaxial_ShaftNH(ByRef MyN As Integer, ByRef L As Double, ByVal sectionId As Integer, ByRef HA As Helical_Analysis_Settings,
-                             ByRef MyI As ProjectInformation, ByRef OptIncludeCorrosion As Boolean, ByRef OptIncludeAeff As Boolean, ByRef Lpos As Double) As Double
+                             ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptIncludeCorrosion As Boolean, ByRef OptIncludeAeff As Boolean, ByRef Lpos As Double) As Double
             Dim Kx As Double = NonHelicalSections(sectionId).getA(False)
             ''E in [psi]'
             If L <= 0 Then Kx = 0 : Return Kx
@@ -333,7 +333,7 @@ Partial Module MOD_PileSettlementAnalysis
             'return the displacement'
             Return Dx
         End Function
-        Private Sub SettlementPYtrim(ByRef PY As PYresponse, ByRef MyI As ProjectInformation, ByRef valmax As Double)
+        Private Sub SettlementPYtrim(ByRef PY As PYresponse, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef valmax As Double)
             Dim PVal As Double, yVal As Integer
             ' When the curve reaches valmax, it is cut after the bracketing index and ends at
             ' (valmax, PVal). If the bracket is already the last point, nothing changes.
@@ -348,7 +348,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Private Sub PerformAcceptanceTests(ByRef MyN As Integer, ByRef Pult As Double, ByRef H As Helical_Anchor, ByRef MyI As ProjectInformation,
+        Private Sub PerformAcceptanceTests(ByRef MyN As Integer, ByRef Pult As Double, ByRef H As Helical_Anchor, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                            ByRef PA() As PileSettlementAcceptance, ByRef HS As Helical_Analysis_Settings, ByRef DS As DesignSection, ByRef HRES As HelicalPileResults, ByRef HP As Helical_Pile)
             Dim i As Integer
             Dim nT As Integer
@@ -381,7 +381,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
 
         End Sub
-        Private Sub PerformAcceptanceTestsNH(ByRef MyN As Integer, ByRef Pult As Double, ByRef MyI As ProjectInformation,
+        Private Sub PerformAcceptanceTestsNH(ByRef MyN As Integer, ByRef Pult As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                            ByRef PA() As PileSettlementAcceptance, ByRef HS As Helical_Analysis_Settings, ByRef DS As DesignSection, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults, Optional PerformTension As Boolean = False)
             Dim i As Integer
             Dim nT As Integer
@@ -560,7 +560,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
             Return MyRetVal
         End Function
-        Public Sub PerformSettlementAnalysisStoneColumn(ByRef MyN As Integer, ByRef DS1 As DesignSection, ByRef tempUserCode As General_SoilCode, ByRef MyB As Boring, ByRef MySoils As List(Of Soil),
+        Public Sub PerformSettlementAnalysisStoneColumn(ByRef MyN As Integer, ByRef DS1 As DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As Boring, ByRef MySoils As List(Of Soil),
                                              optPerformTension As Boolean, ByRef HRES As HelicalPileResults, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile)
             'perform a settlement analysis for a pile (DS 1) that belongs to a section in the DS.  in this case FXl and other previous calculations contain the resistance values leading to the calculation of  Pult
 
@@ -597,7 +597,7 @@ Partial Module MOD_PileSettlementAnalysis
                 SetDesignLoads_PYresponseList(MyN, PileSettlementCriteria, HRES)
             End If
         End Sub
-        Public Shared Function PileWeight_NH(ByRef MyN As Integer, ByRef LoadType As Integer, ByRef MyI As ProjectInformation, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults) As Double
+        Public Shared Function PileWeight_NH(ByRef MyN As Integer, ByRef LoadType As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults) As Double
             Dim Lx As New List(Of Double)
             Dim nL As Integer = HP.Li.Count
             Dim i As Integer

@@ -6,7 +6,7 @@ Partial Module MOD_PileSettlementAnalysis
 
     Partial Public Class PileAnalysisCalculator
 
-        Public Shared Function CalculatePileWeightOnStressPoints(ByRef STRP As StressPoint, ByVal capVal As List(Of Double), ByRef LoadType As Integer, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result, ByRef MCONC() As StructuralMaterial, ByRef MSTL() As StructuralMaterial, ByRef MTIMB() As StructuralMaterial, ByRef HP As Helical_Pile) As Double
+        Public Shared Function CalculatePileWeightOnStressPoints(ByRef STRP As StressPoint, ByVal capVal As List(Of Double), ByRef LoadType As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MCONC() As StructuralMaterial, ByRef MSTL() As StructuralMaterial, ByRef MTIMB() As StructuralMaterial, ByRef HP As Helical_Pile) As Double
             'Int (StressPointDistanceBetweenNodes (x)*(yi+(STRP.X(b-1))/Li)dx, a, b)
             Dim dX As Double
             Dim capValSp(STRP.X.GetUpperBound(0)) As Double 'capcacity at stress points
@@ -70,7 +70,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub CalculateStructuralCapacityWithCodes(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As DesignSection, ByRef H() As Helical_Anchor, ByRef MyXL As MyXML_Result, ByRef MyAxlLoads As LoadGroup, ByRef RES As HelicalPileResults, ByRef HA As Helical_Analysis_Settings)
+        Public Sub CalculateStructuralCapacityWithCodes(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As DesignSection, ByRef H() As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyAxlLoads As LoadGroup, ByRef RES As HelicalPileResults, ByRef HA As Helical_Analysis_Settings)
 
             Dim MyBeamLoad As BeamLoad
             Dim beamCheck As Beam_Check

@@ -23,7 +23,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="MySoils"></param>
         ''' <remarks></remarks>
         Public Sub CalculateCapacities_NH(ByRef P3 As Project3D_Deep, ByRef DS As DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As Boring,
-                                ByRef MySoils As List(Of Soil), ByRef MyXL As MyXML_Result, ByRef HA As Helical_Analysis_Settings,
+                                ByRef MySoils As List(Of Soil), ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As Helical_Analysis_Settings,
                                 ByRef SP As Helical_Pile,
                                 ByRef RES As HelicalPileResults,
                                 ByRef OptionLimitSVEtoTopOfPile As Boolean,
@@ -209,7 +209,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="MySoils"></param>
         ''' <remarks></remarks>
         Public Sub CalculateCapacities_StoneColumn(ByRef P3 As Project3D_Deep, ByRef DS As DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As Boring,
-                                ByRef MySoils As List(Of Soil), ByRef MyXL As MyXML_Result, ByRef HA As Helical_Analysis_Settings,
+                                ByRef MySoils As List(Of Soil), ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As Helical_Analysis_Settings,
                                 ByRef SP As Helical_Pile,
                                 ByRef RES As HelicalPileResults,
                                 ByRef OptionLimitSVEtoTopOfPile As Boolean,

@@ -9,7 +9,7 @@ Partial Module MOD_PileSettlementAnalysis
                                            , ByRef SP As Helical_Pile _
                                            , ByRef DS As DesignSection _
                                            , ByRef H() As Helical_Anchor _
-                                           , ByRef MyXL As MyXML_Result _
+                                           , ByRef MyXL As FormulaFormatting.FractionBuilder _
                                            , ByRef STRP As StressPoint _
                                            , ByRef iSTRP As Integer _
                                            , ByVal UseMobilizedAxialB As Boolean _

@@ -2,7 +2,7 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
 
-        Public Sub CheckStressPointForConcreteSection(ByRef MyN As Integer, ByRef BML As MOD_Loads.BeamLoad, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iSTRP As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyXL As MOD_XmlResults.MyXML_Result, ByRef csec As MOD_ConcreteSections.ConcreteSection, ByRef DSEC As MOD_ConcreteDetailSection.ConcreteDetailedSection, ByRef DSECYY As MOD_ConcreteDetailSection.ConcreteDetailedSection, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConc As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub CheckStressPointForConcreteSection(ByRef MyN As Integer, ByRef BML As BeamLoadFunctions.BeamLoad, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iSTRP As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef csec As SectionModule.ConcreteSection, ByRef DSEC As MOD_ConcreteDetailSection.ConcreteDetailedSection, ByRef DSECYY As MOD_ConcreteDetailSection.ConcreteDetailedSection, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConc As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
             Dim LF As Double = 1
             Dim CC() As MOD_Concrete.Concrete_Check
             Dim CCYY() As MOD_Concrete.Concrete_Check
@@ -435,7 +435,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
         'δημιουργει ενα loading beam και να το περαστει στην buckling ROUTINE.
-        Public Sub PassLoadToBeamLoad(ByRef L1 As MOD_LoadGroup.LoadGroup, ByRef L2 As MOD_Loads.BeamLoad, ByRef MyN As Integer, ByRef OptTension As Boolean)
+        Public Sub PassLoadToBeamLoad(ByRef L1 As MOD_LoadGroup.LoadGroup, ByRef L2 As BeamLoadFunctions.BeamLoad, ByRef MyN As Integer, ByRef OptTension As Boolean)
             ' Only P and Mx are written; every other field of L2 keeps whatever it held.
             If OptTension = False Then
                 L2.P = L1.TotalLoadZcomp(MyN)  'ΔΕΝ ΜΠΑΙΝΕΙ ΚΑΝΟΥΜΕΝΗ ΘΕΤΙΚΗ - 
@@ -449,7 +449,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Dead-load parts, shear and torsion are scaled along with the totals.
         ''' </summary>
-        Public Sub MultiplyBeamLoadsByFactor(ByRef L1 As MOD_Loads.BeamLoad, ByRef F As Double)
+        Public Sub MultiplyBeamLoadsByFactor(ByRef L1 As BeamLoadFunctions.BeamLoad, ByRef F As Double)
             L1.Mx *= F
             L1.MxDL *= F
             L1.Myy *= F
@@ -484,7 +484,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Sub CheckMechanicalStrength(ByRef SP As MOD_Helical.Helical_Pile, ByRef HA As MOD_Helical.Helical_Anchor, ByRef MyN As Integer,
                                            ByRef DS As MOD_DesignSection.DesignSection, ByRef SC As MOD_SteelCodes.Steel_Code,
-                                           ByRef MyXL As MOD_XmlResults.MyXML_Result, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HAA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+                                           ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HAA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             'Calculae mechanical connection strength with safety factor 
             If Not (RES.Fx(MyN) >= 0) AndAlso HA.HasMechanicalConnection Then
                 Dim TcapS As Double
@@ -514,7 +514,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Function AxialCapacityUltStructuralCodes(ByRef SP As MOD_Helical.Helical_Pile, ByRef NH As Object, ByRef LoadType As Integer, ByRef C As MOD_ConcreteCode.ConcreteCode, ByRef S As MOD_SteelCodes.Steel_Code, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef TD As MOD_TimberDesign.TimberDesignCode, ByRef OptUseFS As Boolean, ByRef FS As Double, Optional isnonprismatic As Boolean = False, Optional previoussectionid As Integer = 0, Optional percentage As Single = 0) As Double
+        Public Function AxialCapacityUltStructuralCodes(ByRef SP As MOD_Helical.Helical_Pile, ByRef NH As Object, ByRef LoadType As Integer, ByRef C As ConcreteCodeDefaults.ConcreteCode, ByRef S As MOD_SteelCodes.Steel_Code, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef TD As MOD_TimberDesign.TimberDesignCode, ByRef OptUseFS As Boolean, ByRef FS As Double, Optional isnonprismatic As Boolean = False, Optional previoussectionid As Integer = 0, Optional percentage As Single = 0) As Double
 
             Dim Pst As Double
             Dim ST As MOD_SteelBeams.SteelBeam

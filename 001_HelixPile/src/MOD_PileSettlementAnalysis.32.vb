@@ -6,7 +6,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Sums concrete, steel section, bar and prestress terms. A negative LoadType drops the
         ''' concrete term and changes how prestress is counted.
         ''' </summary>
-        Public Function AxialCapacityUltCSECWithPileSTRcode(ByRef SP As Helical_Pile, ByRef LoadType As Integer, ByRef C As ConcreteCode, ByRef S As Steel_Code, ByRef MyI As ProjectInformation, ByRef CSEC As ConcreteSection) As Double
+        Public Function AxialCapacityUltCSECWithPileSTRcode(ByRef SP As Helical_Pile, ByRef LoadType As Integer, ByRef C As ConcreteCode, ByRef S As Steel_Code, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef CSEC As ConcreteSection) As Double
 
             Dim Vt As Double
             Dim AgrossConc As Double
@@ -83,7 +83,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Function
 
 
-        Public Function AxialCapacityWithPileSTRcode_NH(ByRef SP As Helical_Pile, ByRef MyN As Integer, ByRef LoadType As Integer, ByRef C As PileResistanceSTR, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result, ByRef OptCalcOnStressPoints As Boolean, ByRef RES As HelicalPileResults, ByRef HA As Helical_Analysis_Settings) As Double
+        Public Function AxialCapacityWithPileSTRcode_NH(ByRef SP As Helical_Pile, ByRef MyN As Integer, ByRef LoadType As Integer, ByRef C As PileResistanceSTR, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef OptCalcOnStressPoints As Boolean, ByRef RES As HelicalPileResults, ByRef HA As Helical_Analysis_Settings) As Double
             Dim Pcaps As New List(Of Double)
             Dim TmpCap As Double
             Dim Li As Double

@@ -13,8 +13,8 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="MyXML">Xml file for results</param>
         ''' <returns>Allowable concrete or composite pile load</returns>
         Public Function AxialCapacityWithPileSTRcodeConcTimb(ByRef HA As Helical_Analysis_Settings, ByRef SP As Helical_Pile, ByRef LoadType As Integer,
-                                                             ByRef C As PileResistanceSTR, ByRef MyI As ProjectInformation, ByRef CSEC As ConcreteSection,
-                                                             ByRef MyXML As MyXML_Result, ByRef IsConfinedByRock As Boolean, Optional ByVal Atapered As Single = 0) As Double
+                                                             ByRef C As PileResistanceSTR, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef CSEC As ConcreteSection,
+                                                             ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef IsConfinedByRock As Boolean, Optional ByVal Atapered As Single = 0) As Double
             Dim Fy As Double
             Dim PreStrIsDesigning As Boolean = False 'no allowed for prestress only, all load resistance outside of prestress
             Dim A As Double = 0
@@ -287,9 +287,9 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Initial phase of method to calculate steel pile axial capacity - factor, area and alfa. It return Yield or Fail force
         ''' </summary>
-        Public Function AxialCapacityWithPileSTRcodeSteel(ByRef SP As Helical_Pile, ByRef LoadType As Integer, ByRef C As PileResistanceSTR, ByRef MyI As ProjectInformation,
+        Public Function AxialCapacityWithPileSTRcodeSteel(ByRef SP As Helical_Pile, ByRef LoadType As Integer, ByRef C As PileResistanceSTR, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                           ByRef BM As SteelBeam, ByRef OptBeamIsInt As Boolean,
-                                                          ByRef MyXML As MyXML_Result) As Double
+                                                          ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
 
             Dim Ry As Double
             Dim Fy As Double

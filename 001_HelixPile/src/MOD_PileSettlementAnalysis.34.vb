@@ -11,9 +11,9 @@ Partial Module MOD_PileSettlementAnalysis
         Public Function AxialCapacityWithPileSTRcodeSteel(ByRef SP As MOD_Helical.Helical_Pile,
                                                           ByRef LoadType As Integer,
                                                           ByRef C As PileResistanceSTR,
-                                                          ByRef MyI As MODprojectInfo.ProjectInformation,
+                                                          ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                           ByRef BM As SteelBeam,
-                                                          ByRef OptBeamIsInt As Boolean, ByRef MyXML As MyXML_Result,
+                                                          ByRef OptBeamIsInt As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                           A_Conc_Int As Double, A_Conc_Ext As Double, Fc As Double, ByRef IsConfinedInRockB As Boolean) As Double
 
 #Region "Program"
@@ -91,9 +91,9 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Function AxialCapacityWithPileSTRcode_NH_ULT(ByRef SP As MOD_Helical.Helical_Pile,
                                               ByRef LoadType As Integer,
-                                              ByRef C As MOD_ConcreteCode.ConcreteCode,
+                                              ByRef C As ConcreteCodeDefaults.ConcreteCode,
                                               ByRef S As MOD_SteelCodes.Steel_Code,
-                                              ByRef MyI As MODprojectInfo.ProjectInformation,
+                                              ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                               ByRef TD As MOD_TimberDesign.TimberDesignCode) As Double
 
             Dim RES As New List(Of Double)
@@ -115,9 +115,9 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Function AxialCapacityWithPileSTRcode_NH_DES(ByRef SP As MOD_Helical.Helical_Pile,
                                               ByRef LoadType As Integer,
-                                              ByRef C As MOD_ConcreteCode.ConcreteCode,
+                                              ByRef C As ConcreteCodeDefaults.ConcreteCode,
                                               ByRef S As MOD_SteelCodes.Steel_Code,
-                                              ByRef MyI As MODprojectInfo.ProjectInformation,
+                                              ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                               ByRef TD As MOD_TimberDesign.TimberDesignCode,
                                               ByRef OptUseFS As Boolean, ByRef FS As Double) As Double
 
@@ -166,7 +166,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' PileBIO_CFA_EXT_CASING and HYBRID always get 8. Other methods, and precast types other
         ''' than 0 and 1, return 0.
         ''' </summary>
-        Public Function ReturnPileConcreteType(ByRef IsConfinedByRock As Boolean, ByRef CSEC As MOD_ConcreteSections.ConcreteSection, ByRef SP As MOD_Helical.Helical_Pile) As Integer
+        Public Function ReturnPileConcreteType(ByRef IsConfinedByRock As Boolean, ByRef CSEC As SectionModule.ConcreteSection, ByRef SP As MOD_Helical.Helical_Pile) As Integer
             Dim PileConcreteType As Integer = 0
             Select Case SP.PileInstallMethod
                 Case InstallMethod.PRECAST
@@ -230,7 +230,7 @@ Partial Module MOD_PileSettlementAnalysis
                                            capVal As List(Of Double),
                                            ByRef LoadType As Integer,
                                            ByRef C As PileResistanceSTR,
-                                           ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyXML As MyXML_Result, ByRef SP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+                                           ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef SP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
 
             '   Get capacity values
@@ -335,7 +335,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
 
         End Function
-        Public Sub AdjustStressPointsFromSPTrecord(MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySPT As MOD_SPT.SPT_Record, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub AdjustStressPointsFromSPTrecord(MyN1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySPT As MOD_SPT.SPT_Record, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults)
 
 
             '*****************************************************

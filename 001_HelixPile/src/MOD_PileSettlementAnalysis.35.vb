@@ -33,7 +33,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub AdjustStressPointsFromCPTlog(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As General_SoilCode, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HP As Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef P3 As Project3D_Deep)
+        Public Sub AdjustStressPointsFromCPTlog(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef EQ_TYPE As Integer, ByRef HP As Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef P3 As Project3D_Deep)
 
             Dim i1 As Integer = STRP.fr.GetUpperBound(0)
             Dim MyN As Integer = MyN1
@@ -107,7 +107,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
         End Sub
 
-        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef MyMethodSide As Integer, ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As General_SoilCode, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef IsPlugged As Boolean, Optional ByVal IsInnerSkinFriction As Boolean = False, Optional ByVal IsServiceValue As Boolean = False)
+        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef MyMethodSide As Integer, ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults, ByRef IsPlugged As Boolean, Optional ByVal IsInnerSkinFriction As Boolean = False, Optional ByVal IsServiceValue As Boolean = False)
             ' A method number outside 1–7 leaves tf_shaft unchanged.
             Select Case MyMethodSide
                 Case 1  'LPC
@@ -134,7 +134,7 @@ Partial Module MOD_PileSettlementAnalysis
             End Select
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_LPCmethod(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As General_SoilCode, ByRef STRP As MOD_HelicalPileResults.StressPoint)
+        Public Sub AdjustStressDesignShearCPT_LPCmethod(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint)
             Dim MyLPC As New CPT_LPC_method
             For i = 0 To STRP.SL.GetUpperBound(0)
                 ' Points with negative qC are skipped and keep their previous shaft friction.
@@ -152,7 +152,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub AdjustStressDesignShearCPT_FHWA_GEC8method(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As General_SoilCode, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double)
+        Public Sub AdjustStressDesignShearCPT_FHWA_GEC8method(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double)
             Dim MyFHW As New CPT_FHWA_GE8
             For i = 0 To STRP.SL.GetUpperBound(0)
                 If STRP.SL(i).qC >= 0 Then
@@ -166,7 +166,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_EC7(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As General_SoilCode, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile)
+        Public Sub AdjustStressDesignShearCPT_EC7(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile)
             Dim MyEC7 As New CPT_EC7_Method
             For i = 0 To STRP.SL.GetUpperBound(0)
                 If STRP.SL(i).qC >= 0 Then
@@ -175,7 +175,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_LCPC_method(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As General_SoilCode, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile)
+        Public Sub AdjustStressDesignShearCPT_LCPC_method(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HP As Helical_Pile)
             Dim MyLCC As New CPT_LCPC_Method_1982
             For i = 0 To STRP.SL.GetUpperBound(0)
 
@@ -195,7 +195,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_ElsamiFellenius_method(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As General_SoilCode, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub AdjustStressDesignShearCPT_ElsamiFellenius_method(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             Dim MyELF As New CPT_Elsami_Fellenious_Method
             ' The pile diameter is taken from the section of the first stress point only and is
             ' applied to all points.
@@ -222,7 +222,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_DUCTILE_DRIVEN_TRM(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As General_SoilCode, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
+        Public Sub AdjustStressDesignShearCPT_DUCTILE_DRIVEN_TRM(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             Dim MyDRIV As New CPT_DIP_TRM_Piles
             Dim Dpile As Double = NonHelicalSections(STRP.NHsectionID(0)).getD
             Dim topvert As Integer
@@ -247,7 +247,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Public Sub AdjustStressDesignShearCPT_GermanMethod(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As General_SoilCode, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyPileInstallMethod As Integer, ByRef IsPlugged As Boolean, Optional ByVal IsInnerPlug As Boolean = False, Optional ByVal IsServiceValue As Boolean = False)
+        Public Sub AdjustStressDesignShearCPT_GermanMethod(ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyPileInstallMethod As Integer, ByRef IsPlugged As Boolean, Optional ByVal IsInnerPlug As Boolean = False, Optional ByVal IsServiceValue As Boolean = False)
             For i = 0 To STRP.SL.GetUpperBound(0)
                 If STRP.SL(i).qC >= 0 Then
                     Dim MyCSect As concreteSection
@@ -355,7 +355,7 @@ Partial Module MOD_PileSettlementAnalysis
             RES.TlossProtect(MyN) = LOSSGAL
         End Sub
 
-        Public Sub CalculateCapacityDueToCorrosion(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef MyXL As MyXML_Result, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub CalculateCapacityDueToCorrosion(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
             Dim TP As Double = H.Tp
             Dim DP As Double = H.Dp
             MyXL.Add_SimpleText("Examine capacity loss due to corrosion")
@@ -414,7 +414,7 @@ Partial Module MOD_PileSettlementAnalysis
 #End Region
 
 #Region "Corrosion Loss Formulas"
-        Public Function ThicknessLoss_ICC_AC358(ByRef TYP As Integer, ByRef timeDes As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function ThicknessLoss_ICC_AC358(ByRef TYP As Integer, ByRef timeDes As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim FINALOSS As Double 'ft or m loss
             Select Case TYP
                 Case 0
@@ -431,7 +431,7 @@ Partial Module MOD_PileSettlementAnalysis
             FINALOSS *= ConvertFactorThicknessLossToProperUnits(MyI)
             Return FINALOSS
         End Function
-        Public Function TimeFrom_ThicknessLoss_ICC_AC358(ByRef TYP As Integer, ByRef TH1 As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function TimeFrom_ThicknessLoss_ICC_AC358(ByRef TYP As Integer, ByRef TH1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim T1 As Double = TH1
             T1 *= 1.0# / ConvertFactorThicknessLossToProperUnits(MyI)
             Select Case TYP
@@ -449,7 +449,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Inverse of the two-rate galvanizing law: 0.15 per unit of time up to 0.3, then 0.04. For
         ''' example, 0.38 gives 2 + 0.08 / 0.04 = 4.
         ''' </summary>
-        Public Function TimeFrom_ThicknessLossGalvanizing_AASHTO(ByRef TH1 As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function TimeFrom_ThicknessLossGalvanizing_AASHTO(ByRef TH1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim T1 As Double = TH1
             T1 *= 1.0# / ConvertFactorThicknessLossToProperUnits(MyI)
             Dim TH_20 = 0.3
@@ -459,14 +459,14 @@ Partial Module MOD_PileSettlementAnalysis
                 Return 2 + (T1 - TH_20) / 0.04
             End If
         End Function
-        Public Function TimeFrom_ThicknessLossSteel_AASHTO(ByRef TH1 As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function TimeFrom_ThicknessLossSteel_AASHTO(ByRef TH1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim T1 As Double = TH1
             T1 *= (1.0# / ConvertFactorThicknessLossToProperUnits(MyI))
             Return T1 / 0.12
         End Function
 
 
-        Public Function ThicknessLoss_AASHTO_Galvanizing(ByRef timeDes As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function ThicknessLoss_AASHTO_Galvanizing(ByRef timeDes As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim FINALOSS As Double
             ' Piecewise law, continuous at time 2 where the loss is 0.3. Time 4 gives 0.3 + 0.04 ×
             ' 2 = 0.38.
@@ -481,20 +481,20 @@ Partial Module MOD_PileSettlementAnalysis
             Return FINALOSS
         End Function
 
-        Public Function ThicknessLoss_AASHTO_BareSteel(ByRef timeDes As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function ThicknessLoss_AASHTO_BareSteel(ByRef timeDes As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim FINALOSS As Double
             FINALOSS = 12 * timeDes
             FINALOSS *= ConvertFactorThicknessLossToProperUnits(MyI)
             Return FINALOSS
         End Function
-        Public Function ConvertFactorThicknessLossToProperUnits(ByRef MyI As ProjectInformation) As Double
+        Public Function ConvertFactorThicknessLossToProperUnits(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             ' Every loss formula is multiplied by this one factor, and each TimeFrom function
             ' divides by it first. That keeps each pair inverse to each other in any unit system.
             Return 0.0001 * UnitConvert(1).Dx / UnitConvert(MyI.UnitSystem - 1).Dx
         End Function
 
 
-        Public Function ThicknessLoss_AS_2159_2009(ByRef EXP_CLASS As Integer, ByRef timeDes As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function ThicknessLoss_AS_2159_2009(ByRef EXP_CLASS As Integer, ByRef timeDes As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim FINALOSS As Double 'mm lost
             ' Rates are in mm per unit of design time. An exposure class outside 0–3 gives zero
             ' loss, and negative time is floored at 0. Class 2 at 50 gives 2 mm, which is 0.2 cm.

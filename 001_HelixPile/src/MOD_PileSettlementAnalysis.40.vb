@@ -450,7 +450,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Returns nStages + 1 factors, one for each stage from 0 through nStages inclusive.
         ''' </summary>
-        Public Function GenerateLateralInteractionListForPilesAllStages(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As List(Of Double)
+        Public Function GenerateLateralInteractionListForPilesAllStages(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As List(Of Double)
 
             Dim Myout As New List(Of Double)
 
@@ -470,7 +470,7 @@ Partial Module MOD_PileSettlementAnalysis
             Return Myout
         End Function
 
-        Public Function GenerateLateralInteractionFactorForPilesAtStage(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function GenerateLateralInteractionFactorForPilesAtStage(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim iST As Integer
 

@@ -279,7 +279,7 @@ Partial Module MOD_PileSettlementAnalysis
             Return MyList
         End Function
 
-        Public Function GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef AngleRAD As Double) As List(Of Double)
+        Public Function GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef AngleRAD As Double) As List(Of Double)
             Dim MyList As New List(Of Double)
             ' The bound is inclusive, so the list has nStages + 1 entries, matching
             ' ReturnListOfValues.
@@ -289,7 +289,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
             Return MyList
         End Function
-        Public Function GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef AngleRAD As Double) As Double
+        Public Function GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef AngleRAD As Double) As Double
             Dim N1 = MyN1
             ' Stages past the end of IsActive reuse the last entry. An inactive stage gets 1.0,
             ' meaning no reduction.

@@ -37,7 +37,7 @@ myerror:
         ''' There is no return type, so the result comes back as Object. The moment capacities come
         ''' back through the ByRef MPL arguments.
         ''' </summary>
-        Public Function CalcShearCap(ByRef NH As Object, ByRef CC As ConcreteCode, ByRef MyL As BeamLoad, ByRef MyXML As MyXML_Result, ByRef OptIncludeAxial As Boolean, ByRef MyI As ProjectInformation, ByRef OptRecalcMPLmpls As Boolean, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConcrete As Double, ByRef IsSLS As Boolean, ByRef UsedGFRP As Boolean)
+        Public Function CalcShearCap(ByRef NH As Object, ByRef CC As ConcreteCode, ByRef MyL As BeamLoad, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef OptIncludeAxial As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecalcMPLmpls As Boolean, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConcrete As Double, ByRef IsSLS As Boolean, ByRef UsedGFRP As Boolean)
             Dim myRCsolver As New RCsolver
             Dim myCode As Integer = CC.Index
             Dim Code_Selected As Integer
@@ -70,7 +70,7 @@ myerror:
         ''' The caller's section is changed in place: its reinforcement areas are set and it may get
         ''' IsDrilledPile.
         ''' </summary>
-        Public Function CalcShearCapConcreteSection(ByRef MyC As ConcreteSection, ByRef CC As ConcreteCode, ByRef MyL As BeamLoad, ByRef MyXML As MyXML_Result, ByRef OptIncludeAxial As Boolean, ByRef MyI As ProjectInformation, ByRef OptRecalcMPLmpls As Boolean, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConcrete As Double, ByRef IsSLS As Boolean, ByRef UsedGFRP As Boolean)
+        Public Function CalcShearCapConcreteSection(ByRef MyC As ConcreteSection, ByRef CC As ConcreteCode, ByRef MyL As BeamLoad, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef OptIncludeAxial As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecalcMPLmpls As Boolean, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConcrete As Double, ByRef IsSLS As Boolean, ByRef UsedGFRP As Boolean)
             Dim myRCsolver As New RCsolver
             Dim myCode As Integer = CC.Index
             Dim Code_Selected As Integer
@@ -122,7 +122,7 @@ myerror:
                 MyP.MyPile.MyRes.SetCombinedStressPointResults()
             Next
         End Sub
-        Public Function GenerateAxialInteractionListForFootingPilesAllStages(ByRef F As Footing, ByRef nStages As Integer, ByRef MyI As ProjectInformation, ByRef iPile As Integer, ByRef DS As DesignSection, ByRef Soils As List(Of Soil)) As List(Of Double)
+        Public Function GenerateAxialInteractionListForFootingPilesAllStages(ByRef F As Footing, ByRef nStages As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef iPile As Integer, ByRef DS As DesignSection, ByRef Soils As List(Of Soil)) As List(Of Double)
             'this function sets the inteaction coefficient stage by stage
             'accounting for the active pile at its stage and the loads the inactive ones.
             Dim R As New List(Of Double)
@@ -142,13 +142,13 @@ myerror:
             Next
             Return R
         End Function
-        Public Function GenerateAxialInteractionFactorForFootingPilesAtStageBearing(ByRef F As Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStageBearing(ByRef F As Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'bearing interaction is not capped at the length of only concrete follw the bearing length
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
             Return CalculateAxialInteractionEffectBetweenPileAndPileListBearing(F.Piles(iPile), F.Piles, iPile, MyI)
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListBearing(ByRef P2 As FootingPile, ByRef P1 As List(Of FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListBearing(ByRef P2 As FootingPile, ByRef P1 As List(Of FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             For i = 0 To P1.Count - 1
@@ -160,24 +160,24 @@ myerror:
             Zinteraction = Math.Max(Zinteraction, 0.2)
             Return Zinteraction
         End Function
-        Public Function GenerateAxialInteractionFactorForFootingPilesAtStage(ByRef F As Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStage(ByRef F As Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
             Return CalculateAxialInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, MyI)
         End Function
-        Public Function GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(ByRef F As Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInformation, ByRef DS As DesignSection, ByRef Soils As List(Of Soil)) As Double
+        Public Function GenerateAxialInteractionFactorForFootingPilesAtStagePoulos(ByRef F As Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection, ByRef Soils As List(Of Soil)) As Double
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
             Return CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(MyN1, F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, MyI, DS, Soils)
         End Function
-        Public Function GenerateAxialInteractionFactorsForFootingPiles(ByRef P As List(Of FootingPile), ByRef MyI As ProjectInformation) As List(Of Double)
+        Public Function GenerateAxialInteractionFactorsForFootingPiles(ByRef P As List(Of FootingPile), ByRef MyI As ProjectInfoHelper.ProjectInfo2) As List(Of Double)
             Dim Zinteraction As New List(Of Double)
             For i = 0 To P.Count - 1
                 Zinteraction.Add(CalculateAxialInteractionEffectBetweenPileAndPileList(P(i).MyPile.MyPile, P, i, MyI))
             Next
             Return Zinteraction
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenPileAndPileList(ByRef P2 As Helical_Pile, ByRef P1 As List(Of FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileList(ByRef P2 As Helical_Pile, ByRef P1 As List(Of FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             For i = 0 To P1.Count - 1
@@ -192,7 +192,7 @@ myerror:
             Zinteraction = Math.Max(Zinteraction, 0.2)
             Return Zinteraction
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(ByRef ist As Integer, ByRef P2 As Helical_Pile, ByRef P1 As List(Of FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInformation, ByRef DS As DesignSection, ByRef Soils As List(Of Soil)) As Double
+        Public Function CalculateAxialInteractionEffectBetweenPileAndPileListPOULOS(ByRef ist As Integer, ByRef P2 As Helical_Pile, ByRef P1 As List(Of FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection, ByRef Soils As List(Of Soil)) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             Dim PD As New poulosDavis
@@ -282,7 +282,7 @@ myerror:
 
             Return Zinteraction
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenTwoPiles(ByRef P1 As Helical_Pile, ByRef P2 As Helical_Pile, ByRef MyI As ProjectInformation) As Double
+        Public Function CalculateAxialInteractionEffectBetweenTwoPiles(ByRef P1 As Helical_Pile, ByRef P2 As Helical_Pile, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'interaction between pile 1 and pile 2
             Dim D1 As Double = P1.GetDiameterBasic(0, MyI) * 6
             Dim D2 As Double = P2.GetDiameterBasic(0, MyI) * 6
@@ -296,7 +296,7 @@ myerror:
             dx = 0.1162 * Math.Log(dx) + 1
             Return (dx)
         End Function
-        Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef P1 As FootingPile, ByRef P2 As FootingPile, ByRef MyI As ProjectInformation) As Double
+        Public Function CalculateAxialInteractionEffectBetweenTwoPiles_PileBearing(ByRef P1 As FootingPile, ByRef P2 As FootingPile, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'interaction between pile 1 and pile 2 based on bearing length 
             Dim i As Integer = 0
             ' Non-helical piles use the last segment's diameter for the bearing zone. A belled
@@ -334,7 +334,7 @@ myerror:
             Return (dx)
         End Function
 
-        Public Function GenerateBearingInteractionListForFootingPilesAllStages(ByRef F As Footing, ByRef nStages As Integer, ByRef MyI As ProjectInformation, ByRef iPile As Integer, ByRef DS As DesignSection, ByRef Soils As List(Of Soil)) As List(Of Double)
+        Public Function GenerateBearingInteractionListForFootingPilesAllStages(ByRef F As Footing, ByRef nStages As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef iPile As Integer, ByRef DS As DesignSection, ByRef Soils As List(Of Soil)) As List(Of Double)
             'this function sets the inteaction coefficient stage by stage
             'accounting for the active pile at its stage and the loads the inactive ones.
             Dim R As New List(Of Double)
@@ -354,12 +354,12 @@ myerror:
             Next
             Return R
         End Function
-        Public Function GenerateBearinglInteractionFactorForFootingPilesAtStage(ByRef F As Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function GenerateBearinglInteractionFactorForFootingPilesAtStage(ByRef F As Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim i As Integer = Math.Min(F.IsActive.GetUpperBound(0), MyN1)
             If F.IsActive(i) = False Then Return 1.0R
             Return CalculateBearingInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, MyI)
         End Function
-        Public Function CalculateBearingInteractionEffectBetweenPileAndPileList(ByRef P2 As Helical_Pile, ByRef P1 As List(Of FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInformation) As Double
+        Public Function CalculateBearingInteractionEffectBetweenPileAndPileList(ByRef P2 As Helical_Pile, ByRef P1 As List(Of FootingPile), ByRef iPignore As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Zinteraction As Double = 1.0R
             If P1.Count <= 1 Then Return Zinteraction
             For i = 0 To P1.Count - 1
@@ -371,7 +371,7 @@ myerror:
             Zinteraction = Math.Max(Zinteraction, 0.2)
             Return Zinteraction
         End Function
-        Public Function CalculateBearingInteractionEffectBetweenTwoPiles(ByRef P1 As Helical_Pile, ByRef P2 As Helical_Pile, ByRef MyI As ProjectInformation) As Double
+        Public Function CalculateBearingInteractionEffectBetweenTwoPiles(ByRef P1 As Helical_Pile, ByRef P2 As Helical_Pile, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'interaction between pile 1 and pile 2
             Dim D1 As Double = P1.GetBearingDiameterBasic(0, MyI) * 6
             Dim D2 As Double = P2.GetBearingDiameterBasic(0, MyI) * 6

@@ -91,7 +91,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' gives 5 points and 4 springs. Segments of zero length leave 0 in their slot.
         ''' </summary>
         Public Function SetStructuralKsprings(ByRef HRES As HelicalPileResults, ByRef MyN As Integer,
-                                              ByRef HP As Helical_Pile, ByRef MyI As ProjectInformation) As Double()
+                                              ByRef HP As Helical_Pile, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double()
 
             Const vectCap As Integer = 1
             Dim counter As Integer = -1
@@ -301,7 +301,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
         Public Sub SetStressPointDesignShearTRM_DIP(ByRef MyN As Integer, ByRef STRP As StressPoint, ByRef DS As DesignSection, ByRef HA As Helical_Analysis_Settings,
-                                                    ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As MyXML_Result,
+                                                    ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                     ByRef HP As Helical_Pile, ByRef SPT As DCP_Record)
 
             Dim surfaceElev As Double = Y_Surface(MyN, HP.X, DS.Stages(MyN))
@@ -354,7 +354,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Any GeneralType other than 0, 1 or 2 leaves the result at 0. For type 2, -1 is passed as
         ''' IsRAD, which is nonzero, so FR is converted as radians.
         ''' </summary>
-        Shared Function Nq_IS_2911_2010_FULL(ByRef SP As Helical_Pile, ByRef FR As Double, ByRef IsRAD As Boolean, ByRef MyXL As MyXML_Result) As Double
+        Shared Function Nq_IS_2911_2010_FULL(ByRef SP As Helical_Pile, ByRef FR As Double, ByRef IsRAD As Boolean, ByRef MyXL As FormulaFormatting.FractionBuilder) As Double
 
 
             Select Case SP.GeneralType
@@ -370,7 +370,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Only MyPileType 2 uses the driven curve. Every other value uses the bored curve.
         ''' </summary>
-        Shared Function Nq_IS_2911_201(ByRef FR As Double, ByRef IsRAD As Double, ByRef MyPileType As Integer, ByRef MyXL As MyXML_Result) As Double
+        Shared Function Nq_IS_2911_201(ByRef FR As Double, ByRef IsRAD As Double, ByRef MyPileType As Integer, ByRef MyXL As FormulaFormatting.FractionBuilder) As Double
 
 
             Dim FRdeg As Double = FR
@@ -396,7 +396,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Cohesion is converted to unit system 2 before comparing with 40. Up to 40, alpha is 1.
         ''' At 40 it is 0.662, and at 100 it is 0.25 + 0.75 * 0.223 = 0.417.
         ''' </summary>
-        Shared Function IS2911_GetAdhesionFactorCurve(c As Double, ByRef MyI As ProjectInformation) As Double
+        Shared Function IS2911_GetAdhesionFactorCurve(c As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
 
             Dim CUConsistUnits As Double = c   'respect to Newton- meter - degree C

@@ -4,7 +4,7 @@ Partial Module MOD_PileSettlementAnalysis
             Return Math.Sqrt((STRP.X(i2) - STRP.X(i1)) ^ 2 + (STRP.Y(i2) - STRP.Y(i1)) ^ 2 + (STRP.Z(i2) - STRP.Z(i1)) ^ 2)
         End Function
         '-------------------------------------------------------------------------------------------
-        Public Shared Function ClearDistanceBetweenPilesForWaterFlow(ByRef SP As MOD_Helical.Helical_Pile, ByRef iSP As Integer, ByRef L As List(Of MOD_Footings.FootingPile), ByRef MyI As MODprojectInfo.ProjectInformation, ByRef flowDirectionRAD As Double) As Double
+        Public Shared Function ClearDistanceBetweenPilesForWaterFlow(ByRef SP As MOD_Helical.Helical_Pile, ByRef iSP As Integer, ByRef L As List(Of MOD_Footings.FootingPile), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef flowDirectionRAD As Double) As Double
             ' For each other pile in L, take its projection point on the flow line through SP.
             ' Only piles whose projection lands within one basic diameter of SP count. The
             ' result is the smallest distance from such a pile to its projection point.

@@ -45,7 +45,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Function
 
-        Public Function TorqueFactorPerko2024(ByRef MyD As Double, ByRef MyI As MODprojectInfo.ProjectInformation)
+        Public Function TorqueFactorPerko2024(ByRef MyD As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim PPPD As Double = MyD
             Dim OutValue As Double
             If MyI.UnitSystem > 1 Then

@@ -13,10 +13,10 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Sub CalculateStressPointDesignShearNH _
         (ByRef P3 As Project3D_Deep, ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring, ByVal nF As Integer,
-         ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+         ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
          ByRef DS As DesignSection, ByRef UseSoilBonds As Boolean,
          ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
-         ByRef tempECHO As String, ByRef STRP As StressPoint, ByRef MyXL As MyXML_Result,
+         ByRef tempECHO As String, ByRef STRP As StressPoint, ByRef MyXL As FormulaFormatting.FractionBuilder,
          ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef HRES As HelicalPileResults,
          ByVal OptionLimitSVEtoTopOfPile As Boolean, ByRef IsPlugged As Boolean,
          Optional ByRef IsInnerSkinFriction As Boolean = False)
@@ -233,7 +233,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
         Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef LOADTYPE As Integer,
-                                                ByRef MyXL As MyXML_Result, ByRef FS_SHAFT As Double,
+                                                ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef FS_SHAFT As Double,
                                                 ByRef HP As Helical_Pile) As Double
             Dim tempUserCode As New MOD_SoilCodes.General_SoilCode
             ' The code is reset before the stage's user code is copied into it.
@@ -246,7 +246,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Function
 
         Public Function Return_DesignPileWeightBase(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef LOADTYPE As Integer,
-                                                    ByRef MyXL As MyXML_Result, ByRef FS_SHAFT As Double, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                                                    ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef FS_SHAFT As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                     ByRef HP As Helical_Pile) As Double
             Dim z As Double
             Dim zF_tension As Double

@@ -407,7 +407,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
         Public Sub CalculateSupportCapacities(ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_Helical.Helical_Pile, ByRef tempSoils As List(Of MODsoils.Soil),
-                                              ByRef MyXL() As MOD_XmlResults.MyXML_Result, ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
+                                              ByRef MyXL() As FormulaFormatting.FractionBuilder, ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
                                               ByRef MyB As MOD_BoringClass.Boring, ByRef nStages As Integer, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
                                               ByRef OptionLimitSVEtopOfPile As Boolean, PRED_AXIAL As List(Of Double), PRED_SIDE As List(Of Double), ByRef P3 As MOD_3D_Project.Project3D_Deep,
                                               ByVal OptIncludeExternalRC As Boolean)

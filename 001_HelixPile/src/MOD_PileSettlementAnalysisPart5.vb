@@ -8,7 +8,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
         Public Sub SetAxialStructuralCapacity_NH(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
-                                                 ByRef MyXL As MOD_XmlResults.MyXML_Result, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                                 ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                  ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
 
             Dim myT As Integer = 1
@@ -69,7 +69,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Sub SetAxialStructuralCapacity_Helical(ByRef DS As MOD_DesignSection.DesignSection,
                                                       ByRef SP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
-                                                      ByRef MyN As Integer, ByRef HP() As MOD_Helical.Helical_Anchor, ByRef MyXL As MOD_XmlResults.MyXML_Result,
+                                                      ByRef MyN As Integer, ByRef HP() As MOD_Helical.Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                       ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
 
             '******************************************************************************************************************************************
@@ -219,7 +219,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
         Public Function PileIsInFlowZoneOfAnotherPile(ByRef SP As MOD_Helical.Helical_Pile, ByRef iSP As Integer, ByRef L As List(Of MOD_Footings.FootingPile), ByRef AngFlowRad As Double,
-                                                      ByRef MyI As MODprojectInfo.ProjectInformation, Optional ByRef angShapeDEG As Double = 30.0#) As Boolean
+                                                      ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByRef angShapeDEG As Double = 30.0#) As Boolean
 
             'The angle is defined positive starting from -Y positive direction, clockwise
             'Therefore, also in CAD coordinate plane the same normal angle is applied, 

@@ -29,7 +29,7 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
 
-        Public Sub CalculateStructuralCapacityWithCodesStressPoint(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As DesignSection, ByRef H() As Helical_Anchor, ByRef MyXL As MyXML_Result,
+        Public Sub CalculateStructuralCapacityWithCodesStressPoint(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As DesignSection, ByRef H() As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                        ByRef STRP As StressPoint, ByRef iSTRP As Integer, ByRef MyAxLoads As LoadGroup,
                                                        ByRef RES As HelicalPileResults)
             Dim MYL As BeamLoad
@@ -163,7 +163,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As DesignSection, ByRef H() As Helical_Anchor, ByRef MyXML1() As MyXML_Result,
+        Public Sub CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As DesignSection, ByRef H() As Helical_Anchor, ByRef MyXML1() As FormulaFormatting.FractionBuilder,
                                        ByRef STRP As StressPoint, ByVal UseMobilizedAxialB As Boolean, ByRef RES As HelicalPileResults, ByRef MyAxLoads As LoadGroup, ByRef HA As Helical_Analysis_Settings)
 
             ' MyXML1 needs an entry for every point in STRP.X. SetMPlsForNonHelicalSections must

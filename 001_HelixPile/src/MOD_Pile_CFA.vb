@@ -1,7 +1,7 @@
 Module MOD_Pile_CFA
 
     Public Class FHWA_CFA_Methods
-        Public Function FHWA_adhesion_alpha(ByRef Su As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function FHWA_adhesion_alpha(ByRef Su As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Pa As Double = 2.12
             ' Pa is given in unit system 1 and rescaled by the ratio of stress factors for any
             ' other system, so Su must be in the project's stress units.
@@ -26,7 +26,7 @@ Module MOD_Pile_CFA
         End Function
 
         'this is stored in kPa
-        Public Function FHWA_Nc(ByRef EsAVE As Double, ByRef SuAVE As Double, ByRef RAT_LbyD As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function FHWA_Nc(ByRef EsAVE As Double, ByRef SuAVE As Double, ByRef RAT_LbyD As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Pa As Double = 101.0#
             ' The base here is unit system 2, not system 1 as in the adhesion routine, so
             ' UnitConvert(1) is the reference.
@@ -55,7 +55,7 @@ Module MOD_Pile_CFA
         End Function
 
 
-        Public Function FHWA_Bsands_Nspt(ByRef N60 As Double, ByRef Z As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function FHWA_Bsands_Nspt(ByRef N60 As Double, ByRef Z As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim mZ As Double = Z
             ' Depth is converted from metres to feet for systems above 1. At 16 ft with N60 of 15
             ' or more, beta is 0.96; N60 of 10 gives 0.64.
@@ -68,14 +68,14 @@ Module MOD_Pile_CFA
             FHWA_Bsands_Nspt = Math.Max(FHWA_Bsands_Nspt, 0.25)
             FHWA_Bsands_Nspt = Math.Min(FHWA_Bsands_Nspt, 1.2)
         End Function
-        Public Function FHWA_Ksands_Nspt(ByRef N60 As Double, ByRef Z As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef FR As Double) As Double
+        Public Function FHWA_Ksands_Nspt(ByRef N60 As Double, ByRef Z As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef FR As Double) As Double
             ' FR goes straight to Math.Tan, so it must be in radians. An FR of zero divides by
             ' zero.
             Return FHWA_Bsands_Nspt(N60, Z, MyI) / Math.Tan(FR)
         End Function
 
 
-        Public Function FHWA_KsandsSilts_Alt(ByRef MySL As MODsoils.Soil, ByRef MyDepth As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MySVE As Double, ByRef IsRad As Boolean)
+        Public Function FHWA_KsandsSilts_Alt(ByRef MySL As MODsoils.Soil, ByRef MyDepth As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVE As Double, ByRef IsRad As Boolean)
             Dim mBetaZ As Double = FHWA_BsandsSilts_Alt(MySL, MyDepth, MyI, MySVE)
             If IsRad Then
                 FHWA_KsandsSilts_Alt = mBetaZ / Math.Tan(MySL.FR)
@@ -84,7 +84,7 @@ Module MOD_Pile_CFA
             End If
         End Function
 
-        Public Function FHWA_BsandsSilts_Alt(ByRef MySL As MODsoils.Soil, ByRef MyDepth As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MySVE As Double)
+        Public Function FHWA_BsandsSilts_Alt(ByRef MySL As MODsoils.Soil, ByRef MyDepth As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVE As Double)
             Dim mZ As Double = MyDepth
             Dim Bmax As Double = 200.0#
             ' Only system 1 depths are converted, feet to metres; other systems are taken as
@@ -108,7 +108,7 @@ Module MOD_Pile_CFA
             FHWA_BsandsSilts_Alt = Math.Min(2.5, FHWA_BsandsSilts_Alt)
         End Function
 
-        Public Function FHWA_DDpiles_KsandsSilts_n60(ByRef N60 As Double, ByRef MySL As MODsoils.Soil, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef Ko_Initial As Double, ByRef MySVE As Double, ByRef IsRAD As Boolean) As Double
+        Public Function FHWA_DDpiles_KsandsSilts_n60(ByRef N60 As Double, ByRef MySL As MODsoils.Soil, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Ko_Initial As Double, ByRef MySVE As Double, ByRef IsRAD As Boolean) As Double
             Dim mKso As Double = Ko_Initial
             ' Only types 0 and 2 are back-calculated. Other types, or MySVE of zero or less,
             ' return Ko_Initial unchanged.
@@ -123,7 +123,7 @@ Module MOD_Pile_CFA
             Return mKso
         End Function
 
-        Public Function FHWA_DDpiles_fs_N60_SandsSilts(ByRef N60 As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef PercentFines As Double, ByRef SOIL_TYPE As Integer, ByRef WellGradedPercent As Double) As Double
+        Public Function FHWA_DDpiles_fs_N60_SandsSilts(ByRef N60 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PercentFines As Double, ByRef SOIL_TYPE As Integer, ByRef WellGradedPercent As Double) As Double
             Dim a As Double = 1.0#
             Dim b As Double = 0.1
             Dim c As Double = 4.4
@@ -147,10 +147,10 @@ Module MOD_Pile_CFA
         End Function
 
 
-        Public Function FHWA_DDpiles_Qbearing_N60_SandsSilts(ByRef N60 As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MySL As MODsoils.Soil) As Double
+        Public Function FHWA_DDpiles_Qbearing_N60_SandsSilts(ByRef N60 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySL As MODsoils.Soil) As Double
             Return FHWA_DDpiles_Qbearing_N60_SandsSilts(N60, MyI, MySL.PercentFines, MySL.SoilType, MySL.WellGradedPercent)
         End Function
-        Public Function FHWA_DDpiles_Qbearing_N60_SandsSilts(ByRef N60 As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef PercentFines As Double, ByRef SOIL_TYPE As Integer, ByRef WellGradedPercent As Double) As Double
+        Public Function FHWA_DDpiles_Qbearing_N60_SandsSilts(ByRef N60 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef PercentFines As Double, ByRef SOIL_TYPE As Integer, ByRef WellGradedPercent As Double) As Double
             Dim a As Double = 28.0#
             Dim b As Double = 0.38
             Dim c As Double = 178.0#

@@ -39,7 +39,7 @@ Module MOD_Pile_DRILLED
         ' General FHWA methods
         '================================================================================================================
 
-        Public Function FHWA_adhesion_alpha(ByRef Su As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function FHWA_adhesion_alpha(ByRef Su As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             ' Reference pressure is 100 in unit system 2 stress units. Other systems rescale it by
             ' the ratio of UnitConvert stress factors so that Su/Pa stays dimensionless.
             Dim Pa As Double = 100.0
@@ -81,7 +81,7 @@ Module MOD_Pile_DRILLED
         Public Function FHWA_Nc(ByRef EsAVE As Double,
                                 ByRef SuAVE As Double,
                                 ByRef RAT_LbyD As Double,
-                                ByRef MyI As ProjectInformation) As Double
+                                ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim Pa As Double = 100.0
             If MyI.UnitSystem <> 2 Then
@@ -127,7 +127,7 @@ Module MOD_Pile_DRILLED
         End Function
         Public Function FHWA_Rock_Fsn(ByRef Qu As Double,
                                        ByRef Cfactor As Double,
-                                       ByRef MyI As ProjectInformation) As Double
+                                       ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             'pag A-54
             Dim qp As Double
@@ -144,7 +144,7 @@ Module MOD_Pile_DRILLED
         End Function
         Public Function FHWA_Rock_Fsn(ByRef Qu As Double,
                                       ByRef Cfactor As Double,
-                                      ByRef MyI As ProjectInformation,
+                                      ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                       RQD As Double,
                                       ByRef JointsOpenB As Boolean) As Double
 
@@ -199,7 +199,7 @@ Module MOD_Pile_DRILLED
             Return ae
         End Function
         Public Function FHWA_IGM_sigmaNByPa(ByRef qU As Double,
-                                            ByRef MyI As ProjectInformation,
+                                            ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                             ByRef PHIrc As Double,
                                             ByRef RQD As Double,
                                             ByRef JointsAreOpenB As Boolean,
@@ -231,7 +231,7 @@ Module MOD_Pile_DRILLED
 
         End Function
         Public Function FHWA_IGM_Alpha(ByRef qU As Double,
-                                       ByRef MyI As ProjectInformation,
+                                       ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                        ByRef PHIrc As Double,
                                        ByRef RQD As Double,
                                        ByRef JointsAreOpenB As Boolean,
@@ -271,7 +271,7 @@ Module MOD_Pile_DRILLED
         ' ==================================================================================================================
         ' SOIL METHODS
         '==================================================================================================================
-        Public Function FHWA_1999_qtipClays(ByRef rat_Z_D As Double, ByRef Su As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function FHWA_1999_qtipClays(ByRef rat_Z_D As Double, ByRef Su As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'qs <= 0.11 Pa an  <3.75
             'qtip<80 t/m^2, <8 Mpa
 
@@ -297,7 +297,7 @@ Module MOD_Pile_DRILLED
             ' Example: z/D = 1 gives 7.2. From z/D = 2.5 on, the value is held at 9.
             Return Math.Min(6 * (1 + 0.2 * rat_Z_D), 9)
         End Function
-        Public Function FHWA_1999_quMaxClays(ByRef MyI As ProjectInformation) As Double
+        Public Function FHWA_1999_quMaxClays(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             If MyI.UnitSystem = 1 Then
                 Return 80.0
             Else
@@ -307,7 +307,7 @@ Module MOD_Pile_DRILLED
         Public Function FHWA_1999_TipResistanceSPT(ByRef n60 As Double,
                                     ByRef sigma_v As Double,
                                     ByRef SL As Soil,
-                                    ByRef MyI As ProjectInformation) As Double
+                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'pag 4-142
             'Empirical method Meyerhoff 1959
             'used by ASSHTO 2008
@@ -367,7 +367,7 @@ Module MOD_Pile_DRILLED
                                ByRef qu_Rock As Double,
                                ByRef fc As Double,
                                ByRef OPT_JOINTS_OPEN As Boolean,
-                               ByRef MyI As ProjectInformation) As Double
+                               ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             '    Qside = a * C * (Qa / C) ^ .5
 
             'pag 3-28
@@ -475,7 +475,7 @@ Module MOD_Pile_DRILLED
         End Function
         Public Function FHWA_1999_BetaSands(ByRef N60 As Double,
                        ByRef depth As Double,
-                       ByRef MyI As ProjectInformation,
+                       ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                        ByRef SOIL_TYPE As Integer,
                        ByRef HAS_CASING As Double, ByVal PERCENT_GRAVEL As Double) As Double
 
@@ -525,7 +525,7 @@ Module MOD_Pile_DRILLED
 
             Return beta
         End Function
-        Public Shared Function FHWA_1999_qsMaxSands(ByRef MyI As ProjectInformation) As Double
+        Public Shared Function FHWA_1999_qsMaxSands(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim qsMax As Double, ConvF As Double
             ' 4 is in unit system 1 stress units and is converted to the project system.
             qsMax = 4
@@ -538,7 +538,7 @@ Module MOD_Pile_DRILLED
         Public Function FHWA_1999_qMax_Rock_IGM_Cohesive(ByRef RQD As Double,
                                          ByRef qu As Double,
                                          ByRef JointCondition As Integer,
-                                         ByRef MyI As ProjectInformation,
+                                         ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                          ByRef RockType As Integer,
                                          ByRef RockQuality As Integer,
                                          ByRef sl As Soil,
@@ -719,7 +719,7 @@ Module MOD_Pile_DRILLED
                                                            ByRef Sv As Double,
                                                            ByRef td As Double,
                                                            ByVal DepthSocketL As Double,
-                                                           ByRef MyI As ProjectInformation) As Double
+                                                           ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Kp As Double, Kd As Double, qs As Double
 
             ' Sv and td must be nonzero, since both appear as divisors. Example: Sv/D = 1 and
@@ -735,7 +735,7 @@ Module MOD_Pile_DRILLED
         End Function
         Public Function FHWA_1999_CanadianIsApplicable(ByRef RockTYpe As Integer,
                                                        ByRef PileDiamInchCM As Double,
-                                                       ByRef MyI As ProjectInformation,
+                                                       ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                        ByRef Sv As Double,
                                                        ByRef td As Double) As Boolean
 
@@ -769,7 +769,7 @@ Module MOD_Pile_DRILLED
         Public Shared Sub OneilReeseSetPYsideCurve(ByRef PY As MOD_HelicalPileResults.PYresponse,
                                                    ByRef tSIDE As Double,
                                                    ByRef Dinch As Double,
-                                                   ByRef sl As Soil, ByRef MyI As ProjectInformation)
+                                                   ByRef sl As Soil, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' AlgoType starts at 0, the sand trend. Every case that sets nothing falls to it: sand
             ' with gravel of 15 percent or less or exactly 50, clays with a friction angle or no
             ' cohesion, and bedrock with a friction angle and c below Lim1.
@@ -1016,7 +1016,7 @@ Module MOD_Pile_DRILLED
         Public Shared Sub Oneil_Reese_SetTipCurve(ByRef PY As MOD_HelicalPileResults.PYresponse,
                                                   ByRef Qbase As Double,
                                                   ByRef Dtip As Double,
-                                                  ByRef sl As Soil, ByRef MyI As ProjectInformation)
+                                                  ByRef sl As Soil, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim AlgoType As Integer
             Select Case sl.SoilType
                 Case ESoilType.soilSILT
@@ -1058,8 +1058,8 @@ Module MOD_Pile_DRILLED
         Public Function CALTRANS8_Qu_Clays(ByRef Su As Double,
                                            ByRef zBASE As Double,
                                            ByRef D As Double,
-                                           ByRef MyI As ProjectInformation,
-                                           ByRef myxml As MyXML_Result) As Double
+                                           ByRef MyI As ProjectInfoHelper.ProjectInfo2,
+                                           ByRef myxml As FormulaFormatting.FractionBuilder) As Double
             Dim Ksu As Double
             Dim Su_MPa_Limit5ksf As Double
             Dim Zbase_D As Double
@@ -1145,7 +1145,7 @@ Module MOD_Pile_DRILLED
             Return Qu
         End Function
         Public Function CALTRANS_CohesionlessSideResistanceDrilledShafts(ByRef sv As Double,
-                                                        ByRef MyI As ProjectInformation,
+                                                        ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                         ByRef z As Double,
                                                         ByRef N60 As Double,
                                                         ByRef SOIL_TYPE As Integer) As Double
@@ -1201,7 +1201,7 @@ Module MOD_Pile_DRILLED
         ''' factor and no qs cap.
         ''' </summary>
         Public Function CALTRANS_CohesionlessSideResistanceDrilledShafts_Ko(ByRef sv As Double,
-                                                        ByRef MyI As ProjectInformation,
+                                                        ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                         ByRef z As Double,
                                                         ByRef N60 As Double,
                                                         ByRef SOIL_TYPE As Integer) As Double

@@ -268,7 +268,7 @@ Module MOD_Pile_Settlement_Acceptance
             Me.a *= Utemp.Dx
         End Sub
         Public Function ReturnYatP(ByRef P As Double, ByRef Dp As Double, ByRef Ds As Double, ByRef Kpile As Double,
-        ByRef MyI As ProjectInformation)
+        ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim Y1 As Double
             ' The settlement line is a + bP*Dp + bS*Ds + P/Kpile: a fixed offset, offsets
             ' proportional to plate and shaft diameter, then the elastic shortening. For Davisson,
@@ -288,17 +288,17 @@ Module MOD_Pile_Settlement_Acceptance
             Return Y1
         End Function
         Public Sub SetPYgraphPYresponse(ByRef PY As PYresponse, ByRef Pult As Double,
-                                        ByRef MyI As ProjectInformation, ByRef HP As Helical_Pile, ByRef H As Helical_Anchor, ByRef HA As Helical_Analysis_Settings, ByVal MyN As Integer, ByRef MyHRES As HelicalPileResults)
+                                        ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef HP As Helical_Pile, ByRef H As Helical_Anchor, ByRef HA As Helical_Analysis_Settings, ByVal MyN As Integer, ByRef MyHRES As HelicalPileResults)
             SetPYgraph(PY.y, PY.P, Pult, MyI, HP, H, HA, MyN, MyHRES)
         End Sub
 
         Public Sub SetPYgraphPYresponseNH(ByRef PY As PYresponse, ByRef Pult As Double,
-         ByRef MyI As ProjectInformation, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByVal MyN As Integer, ByRef LoadType As Integer, ByRef HRES As HelicalPileResults)
+         ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByVal MyN As Integer, ByRef LoadType As Integer, ByRef HRES As HelicalPileResults)
             SetPYgraphNH(PY.y, PY.P, Pult, MyI, HP, HA, MyN, LoadType, HRES)
         End Sub
 
         Public Sub SetPYgraph(ByRef Y() As Double, ByRef P() As Double, ByRef Pult As Double,
-                               ByRef MyI As ProjectInformation, ByRef HP As Helical_Pile, ByRef H As Helical_Anchor,
+                               ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef HP As Helical_Pile, ByRef H As Helical_Anchor,
                                ByRef HA As Helical_Analysis_Settings, ByVal MyN As Integer, ByRef MyRES As HelicalPileResults)
             ' This sub sets the maximum load that provokes = settlement from the curve
             Dim i As Integer
@@ -343,7 +343,7 @@ Module MOD_Pile_Settlement_Acceptance
         ''' Y(0) is the offset intercept.
         ''' </summary>
         Public Sub SetPYgraph(ByRef Y() As Double, ByRef P() As Double, ByRef Pult As Double,
-                               ByRef MyI As ProjectInformation, ByRef Dp As Double, ByRef Ds As Double, ByRef Kpile As Double)
+                               ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Dp As Double, ByRef Ds As Double, ByRef Kpile As Double)
             ' This sub sets the maximum load that provokes = settlement from the curve
             ReDim Y(2 - 1)
             ReDim P(2 - 1)
@@ -353,7 +353,7 @@ Module MOD_Pile_Settlement_Acceptance
             P(1) = Pult
         End Sub
         Public Sub SetPYgraphNH(ByRef Y() As Double, ByRef P() As Double, ByRef Pult As Double,
-           ByRef MyI As ProjectInformation, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings,
+           ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings,
            ByVal MyN As Integer, ByRef LoadType As Integer, ByRef HRES As HelicalPileResults)
             ' This sub sets the maximum load that provokes = settlement from the curve
             Dim i As Integer

@@ -28,7 +28,7 @@ Module MOD_SPT
         ''' value by the UnitConvert stress ratio. Entries 0 to 5 of each array are per soil type;
         ''' Qmax starts at 0 and UseQmax at False.
         ''' </summary>
-        Public Sub New(ByRef MyI As ProjectInformation)
+        Public Sub New(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Lamda = 0.13
             If MyI.UnitSystem = 2 Then
                 Lamda = 6.2 'SI units
@@ -589,7 +589,7 @@ Module MOD_SPT
         ''' Samples Steps+1 depths from the bore elevation EL down by Dplus. It returns the smallest
         ''' capped tip pressure and reports average E, G and rEur through ByRef arguments.
         ''' </summary>
-        Public Function GetLowBearingPressure(ByRef MyN As Integer, ByRef DS1 As DesignSection, ByRef ST As Stage, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef SPA As SPT_Bearing_Analysis, ByRef EL As Double, ByRef X As Double, Steps As Double, Dplus As Double, ByRef UseCustomLineMode As Boolean, ByRef OptConsiderSressChanges As Boolean, ByRef EsoilAve As Double, ByRef GsoilAve As Double, ByRef MyNSPT As Double, ByRef MyXL As MyXML_Result, ByRef PILETYPE As Integer, ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
+        Public Function GetLowBearingPressure(ByRef MyN As Integer, ByRef DS1 As DesignSection, ByRef ST As Stage, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SPA As SPT_Bearing_Analysis, ByRef EL As Double, ByRef X As Double, Steps As Double, Dplus As Double, ByRef UseCustomLineMode As Boolean, ByRef OptConsiderSressChanges As Boolean, ByRef EsoilAve As Double, ByRef GsoilAve As Double, ByRef MyNSPT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef PILETYPE As Integer, ByRef rEURave As Double, ByRef P3 As Project3D_Deep) As Double
 
             Dim Depth() As Double
             Dim TZ() As Double
@@ -722,7 +722,7 @@ Module MOD_SPT
             Return G
         End Function
 
-        Public Sub DrawSPTgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInformation, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphSetting, ByRef DS As DesignSection, ByRef AddYtittle As Integer)
+        Public Sub DrawSPTgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As DesignSection, ByRef AddYtittle As Integer)
             ' Any drawing error jumps to L0 and leaves the graph unfinished without notice.
             On Error GoTo L0
 
@@ -821,7 +821,7 @@ Module MOD_SPT
 L0:
         End Sub
 
-        Public Sub DrawRQDgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInformation, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphSetting, ByRef DS As DesignSection, ByRef AddYtittle As Integer)
+        Public Sub DrawRQDgraph(ByRef g As Graphics, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As DesignSection, ByRef AddYtittle As Integer)
             On Error GoTo L0
 
             Dim MaxSPTvalue As Integer = 100
@@ -1006,7 +1006,7 @@ L0:
         End Sub
 
 
-        Public Function SetFrictionAtElevation(ByRef MyDepth1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As General_SoilCode, ByRef EQ_TYPE1 As Integer, ByRef IsRad As Boolean, ByRef MyI As ProjectInformation, ByRef MyXL As MyXML_Result, ByRef N60 As Double, ByRef NsptUsed As Double, ByRef N60_NoDepthCorr As Double, ByRef AnalysisMethodTYP As Integer) As Double
+        Public Function SetFrictionAtElevation(ByRef MyDepth1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQ_TYPE1 As Integer, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef N60 As Double, ByRef NsptUsed As Double, ByRef N60_NoDepthCorr As Double, ByRef AnalysisMethodTYP As Integer) As Double
             Dim FR As Double = MySL.FR
             ' An empty point array returns the soil's own friction angle.
             If DP.Count = 0 Then Return FR
@@ -1020,7 +1020,7 @@ L0:
             Return FR
         End Function
 
-        Public Shared Function SetFrictionAtElevationSPT(ByRef MyDepth1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As General_SoilCode, ByRef EQ_TYPE1 As Integer, ByRef IsRad As Boolean, ByRef MyI As ProjectInformation, ByRef MyXL As MyXML_Result, ByRef N60 As Double, ByRef nn1 As Double, ByRef N60_NoDepthCorr As Double, ByRef AnalysisMethodTYP As Integer, Optional ByRef nEfficiency As Double = 70) As Double
+        Public Shared Function SetFrictionAtElevationSPT(ByRef MyDepth1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQ_TYPE1 As Integer, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef N60 As Double, ByRef nn1 As Double, ByRef N60_NoDepthCorr As Double, ByRef AnalysisMethodTYP As Integer, Optional ByRef nEfficiency As Double = 70) As Double
             Dim FR As Double = MySL.FR
             N60 = nn1
 
@@ -1163,7 +1163,7 @@ L0:
             Return FR
         End Function
 
-        Public Shared Sub SetEffectiveCohesionMudstonesEtc(ByRef MySL As Soil, ByRef nn1 As Integer, ByRef MyI As ProjectInformation, ByRef tempuserCode As General_SoilCode, ByRef c1 As Double)
+        Public Shared Sub SetEffectiveCohesionMudstonesEtc(ByRef MySL As Soil, ByRef nn1 As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempuserCode As SoilCodeDefaults.SoilCodeSet, ByRef c1 As Double)
             Dim SV As Double = c1
             If (MySL.SoilType = 4 Or MySL.SoilType = 5) AndAlso (MySL.Name.ToLower.Contains("mudstone") Or MySL.Description.ToLower.Contains("mudstone")) Then
                 ' Cohesion is 2N in unit system 2 units, then converted to the project system and
@@ -1195,7 +1195,7 @@ L0:
 
         End Sub
 
-        Public Function SetUndrainedStrengthAtElevation(ByRef MyDepth1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As General_SoilCode, ByRef MyXL As MyXML_Result) As Double
+        Public Function SetUndrainedStrengthAtElevation(ByRef MyDepth1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyXL As FormulaFormatting.FractionBuilder) As Double
             Dim N60 As Double = GetSPTatDepth(MyDepth1)
             ' Only type 1 soils get a value; any other type returns 0.
             If MySL.SoilType <> 1 Then Exit Function
@@ -1216,7 +1216,7 @@ L0:
             Return Sout
         End Function
 
-        Public Function SetElasticityAtElevation(ByRef MyDepth1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As General_SoilCode) As Double
+        Public Function SetElasticityAtElevation(ByRef MyDepth1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
             Dim nn1 As Double = GetSPTatDepth(MyDepth1)
             Return SetElasticityAtElevationSPTvalue(nn1, MySL, MySVE, tempUserCode)
 
@@ -1226,7 +1226,7 @@ L0:
         ''' Starts from the soil's own E, which is returned unchanged for types not handled below
         ''' and for a non-mudstone type 5.
         ''' </summary>
-        Public Shared Function SetElasticityAtElevationSPTvalue(ByRef nn1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As General_SoilCode) As Double
+        Public Shared Function SetElasticityAtElevationSPTvalue(ByRef nn1 As Double, ByRef MySL As Soil, ByRef MySVE As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As Double
             Dim S As Double = MySL.E
             Dim E1 As Double
             Dim Evariance As Double = 0.35
@@ -1280,7 +1280,7 @@ L0:
         ''' <summary>
         ''' Has no soil fallback: type 5 and any unknown type return 0.
         ''' </summary>
-        Public Function SetElasticityFromSPT(ByRef MySoilType As Integer, ByRef Nvalue As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function SetElasticityFromSPT(ByRef MySoilType As Integer, ByRef Nvalue As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim S As Double
             Dim nn1 As Double = Nvalue
             Dim E1 As Double

@@ -1,6 +1,6 @@
 Partial Module MOD_Seismic
     Partial Public Class SeismicWallResultCalculator
-        Public Shared Sub CALC_EQ_R_SHI(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInformation, ByRef tempECHO As String, ByRef MySpaceS As String)
+        Public Shared Sub CALC_EQ_R_SHI(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String)
             'calculates Richards Shi earthquake pressure
             Dim h As Integer = MyW.Nd
             Dim nSupL As Integer = MyW.RES.Nd
@@ -281,7 +281,7 @@ EndSub:
                 Next a
             End If
         End Sub
-        Public Shared Sub Seismic_SEMIRIGID(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInformation, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As MyXML_Result)
+        Public Shared Sub Seismic_SEMIRIGID(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             Dim h As Integer = MyW.Nd
             Dim i As Integer
             Dim Hei As Double
@@ -418,7 +418,7 @@ EndSub:
             Catch ex As Exception
             End Try
         End Sub
-        Public Shared Sub CALC_EQ_USER(ByRef MyN As Integer, ByVal DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As Stage, ByRef OptRecordXML As Boolean, ByRef MyXML As MyXML_Result, ByRef MyI As ProjectInformation)
+        Public Shared Sub CALC_EQ_USER(ByRef MyN As Integer, ByVal DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As Stage, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             'calculates user input EQ pressure
             Dim i As Integer
             Dim nn As Integer = MyW.Nd

@@ -8,7 +8,7 @@ Partial Module MOD_Seismic
         Public Shared Sub Draw_SeismicP(ByRef target As PrintPageEventArgs, ByRef MyFontSize As Integer,
                      ByVal MyWidth As Integer, ByVal MyHeight As Integer,
                      ByRef ST As List(Of Stage),
-                     ByVal MyXo As Integer, ByRef MyYo As Integer, ByRef MyI As ProjectInformation)
+                     ByVal MyXo As Integer, ByRef MyYo As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
             Dim DrawLine As Boolean
             Dim MethodS As String
@@ -209,9 +209,9 @@ Partial Module MOD_Seismic
         Public Shared Sub CALC_EQ_Wood(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
                                 ByRef MyW As WallResults,
                                 ByRef ST As Stage, ByRef GWT As GroundWater,
-                                ByRef MyI As ProjectInformation, ByRef MyB As Boring, ByRef tempUserCode As General_SoilCode,
+                                ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyB As Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                 ByVal UseAverageEQB As Boolean, ByRef tempECHO As String, ByRef DS As DesignSection,
-                                ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXMl As Boolean, ByRef MyXML As MyXML_Result, ByRef P3 As Project3D_Deep)
+                                ByRef UseCustomLineMode As Boolean, ByRef MySpaceS As String, ByRef OptRecordXMl As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef P3 As Project3D_Deep)
             ' Calculates seismic loads/pressure due to average earthquake acceleration of ax:
             ' where ax = Ainertial, and
             ' KH = Ainertial / (1-Vinertial)
@@ -242,7 +242,7 @@ Partial Module MOD_Seismic
         Public Shared Sub CALC_EQ_Wood_Impervious(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
                                  ByRef MyW As WallResults,
                                  ByRef ST As Stage, ByRef GWT As GroundWater,
-                                 ByRef MyI As ProjectInformation, ByRef OptRecordXML As Boolean, ByRef MyXML As MyXML_Result)
+                                 ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             ' Calculates seismic loads/pressure due to average earthquake acceleration of ax:
             ' where ax = Ainertial, and
             ' KH = Ainertial / (1-Vinertial)
@@ -456,7 +456,7 @@ Partial Module MOD_Seismic
         Public Shared Sub CALC_EQ_Wood_Pervious(ByRef MyN As Integer, ByRef DR_SIDE As Integer,
                                  ByRef MyW As WallResults,
                                  ByRef ST As Stage, ByRef GWT As GroundWater,
-                                 ByRef MyI As ProjectInformation, ByRef OptRecordXML As Boolean, ByRef MyXML As MyXML_Result)
+                                 ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
 
             ' Calculates seismic loads/pressure due to average earthquake acceleration of ax:
             ' where ax = Ainertial, and

@@ -24,7 +24,7 @@ Partial Module MOD_Seismic
         ''' </summary>
         Public Shared Sub EQ_DistributeTrapezoid(ByRef ST As MOD_StageClass.Stage, ByRef MyW As MOD_WallResults.WallResults, ByRef iSUR As Integer,
                         ByRef H As Double, ByRef FEQ As Double, ByRef nBase As Integer, ByRef nEXC As Integer, ByRef tempECHO As String, ByRef MySpaceS As String,
-                        ByRef EQ_I() As Double, ByRef EQ_J() As Double, ByRef MyI As ProjectInformation, ByRef OptRecordXML As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result)
+                        ByRef EQ_I() As Double, ByRef EQ_J() As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             Dim i As Integer
             Dim myak As Double
             Dim myaki As Double
@@ -206,7 +206,7 @@ Partial Module MOD_Seismic
             End If
         End Sub
 
-        Public Shared Sub CALC_EQ_R_Machairas_Iskander(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInformation, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef aSUR As Double, ByRef OptRecordXML As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result)
+        Public Shared Sub CALC_EQ_R_Machairas_Iskander(ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String, ByRef MySpaceS As String, ByRef aSUR As Double, ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder)
             Dim iSUR As Integer
             Dim iLR_ As Integer
 

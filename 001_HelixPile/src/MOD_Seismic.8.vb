@@ -2,7 +2,7 @@ Partial Module MOD_Seismic
     Partial Public Class SeismicWallResultCalculator
 
         Public Shared Function Return_KpEQ(ByVal FR As Double, ByRef FRisRAD As Boolean, ByRef KxPerm As Double, ByRef GT As Double, ByRef GD As Double,
-                        ByRef GW As Double, ByVal UseWallFrictionB As Boolean, ByRef ax As Double, ByRef ay As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef IsSubmerged As Boolean, ByRef MyPermeabilityCheck As Integer, ByVal BetaWall As Double, ByRef AlphaSurface As Double, ByRef EQisVALID As Boolean, ByRef UseLancellotaB As Boolean,
+                        ByRef GW As Double, ByVal UseWallFrictionB As Boolean, ByRef ax As Double, ByRef ay As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef IsSubmerged As Boolean, ByRef MyPermeabilityCheck As Integer, ByVal BetaWall As Double, ByRef AlphaSurface As Double, ByRef EQisVALID As Boolean, ByRef UseLancellotaB As Boolean,
                         ByRef echo As String, ByRef tempSpace As String, ByRef Winst As MOD_WallResults.WallInstance) As Double
 
             Dim AssignString, DeltaString As String
@@ -84,7 +84,7 @@ Partial Module MOD_Seismic
             Return kp_eq
         End Function
         Public Shared Function Coulomb_KpEQ(ByRef MyFR As Double, ByRef Asur As Double, ByRef Awall As Double, ByRef DFR As Double, ByRef IsRad As Boolean, ByRef GetToHorizontal As Boolean, ByRef Ax As Double, ByRef Ay As Double,
-                                                        ByRef IsSubmerged As Boolean, ByRef MyPermeabilityCheck As Integer, ByRef KxPerm As Double, ByRef GT As Double, ByRef GD As Double, ByRef GW As Double, ByVal MyI As MODprojectInfo.ProjectInformation, ByRef tempECHO As String) As Double
+                                                        ByRef IsSubmerged As Boolean, ByRef MyPermeabilityCheck As Integer, ByRef KxPerm As Double, ByRef GT As Double, ByRef GD As Double, ByRef GW As Double, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByRef tempECHO As String) As Double
 
 
             Dim tempFR As Double = MyFR
@@ -153,7 +153,7 @@ Partial Module MOD_Seismic
         End Function
 
         Public Shared Function Lancellota_KpEQ(ByRef MyFR As Double, ByRef Asur As Double, ByRef DFR As Double, ByRef IsRad As Boolean, ByRef GetToHorizontal As Boolean, ByRef Ax As Double, ByRef Ay As Double,
-                                                        ByRef IsSubmerged As Boolean, ByRef MyPermeabilityCheck As Integer, ByRef KxPerm As Double, ByRef GT As Double, ByRef GD As Double, ByRef GW As Double, ByVal MyI As MODprojectInfo.ProjectInformation,
+                                                        ByRef IsSubmerged As Boolean, ByRef MyPermeabilityCheck As Integer, ByRef KxPerm As Double, ByRef GT As Double, ByRef GD As Double, ByRef GW As Double, ByVal MyI As ProjectInfoHelper.ProjectInfo2,
                                                         ByRef IsPervious As Boolean, ByRef tempECHO As String) As Double
 
             Dim KpResult, tempAW As Double
@@ -232,7 +232,7 @@ Partial Module MOD_Seismic
         ''' <summary>
         ''' UnitSystem 1 is imperial; every other value is treated as metric.
         ''' </summary>
-        Public Shared Function gAcceleration(ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Shared Function gAcceleration(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'Returns g = gravitational acceleration
             If MyI.UnitSystem = 1 Then
                 Return 32.174 'ft/sec^2
@@ -250,7 +250,7 @@ Partial Module MOD_Seismic
             Return Math.Sqrt(E * (1 - v) / (gamma * (1 + v) * (1 - (2 * v))))
 
         End Function
-        Public Shared Function Cp_apparentVelocity(ByRef SL As MODsoils.Soil, ByRef MyI As MODprojectInfo.ProjectInformation, ByVal IsAboveGWT As Boolean, ByRef CalculateAtSVE As Boolean, ByRef sve As Double,
+        Public Shared Function Cp_apparentVelocity(ByRef SL As MODsoils.Soil, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal IsAboveGWT As Boolean, ByRef CalculateAtSVE As Boolean, ByRef sve As Double,
                                                    ByRef MyOCR As Double) As Double
             'Returns the apparent Vp, EC 8-2: Annex B ,section 3
             Dim Vel, E, GammaBulk As Double
@@ -283,7 +283,7 @@ Partial Module MOD_Seismic
             'units are input as METRIC: E= kPa, gamma= kN/m3
             Return Math.Sqrt(E / (2 * gamma * (1 + v)))
         End Function
-        Public Shared Function Cs_apparentVelocity(ByRef SL As MODsoils.Soil, ByRef MyI As MODprojectInfo.ProjectInformation, ByVal IsAboveGWT As Boolean, ByRef CalculateAtSVE As Boolean, ByRef sve As Double,
+        Public Shared Function Cs_apparentVelocity(ByRef SL As MODsoils.Soil, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal IsAboveGWT As Boolean, ByRef CalculateAtSVE As Boolean, ByRef sve As Double,
                                                    ByRef MyOCR As Double) As Double
             'Returns the apparent Vs EC 8-2: Annex B ,section 3
 
@@ -353,7 +353,7 @@ Partial Module MOD_Seismic
             Inc = Mod_Math.RAD(IncidenceAngleDEG)
             Return (Vs / (2 * Cs)) + (R * as1 / (Cs ^ 2))
         End Function
-        Public Shared Function Tunnel_CurvatureDistortion(ByRef D As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Shared Function Tunnel_CurvatureDistortion(ByRef D As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim FS As Double = 0.24
             Dim WaveLength, Amplitude As Double

@@ -15,13 +15,13 @@ Partial Module MOD_Seismic
                                                   ByRef MyW As WallResults,
                                                   ByVal ST As Stage,
                                                   ByRef MyB As Boring,
-                                                  ByRef tempUserCode As General_SoilCode,
+                                                  ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                   ByVal IncludeOnlyHydrodynamicB As Boolean,
                                                   ByRef tempECHO As String,
                                                   ByRef DS As DesignSection,
                                                   ByRef MySoils As List(Of Soil),
                                                   ByRef OptRecordXML As Boolean,
-                                                  ByRef MyXML As MyXML_Result,
+                                                  ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                   ByRef MyScratch As ScratchWriter,
                                                   ByRef P3 As Project3D_Deep)
             '=================================================
@@ -73,11 +73,11 @@ Partial Module MOD_Seismic
         ''' soil and hydrodynamic thrusts are stored on the stage.
         ''' </summary>
         Public Shared Sub Calculate_Seismic_PresBase(
-                                                  ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInformation, ByRef MyB As Boring, ByRef tempUserCode As General_SoilCode, ByVal IncludeOnlyHydrodynamicB As Boolean,
+                                                  ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyB As Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal IncludeOnlyHydrodynamicB As Boolean,
                                             ByRef tempECHO As String, ByVal PassSeismicToStageB As Boolean,
                                                 ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySoils As List(Of Soil),
                                                 ByRef MySpaceS As String,
-                                            ByRef OptRecordXML As Boolean, ByRef MyXML As MyXML_Result, ByRef MyScratch As ScratchWriter, ByRef P3 As Project3D_Deep)
+                                            ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyScratch As ScratchWriter, ByRef P3 As Project3D_Deep)
             '=================================================
             '   beta version!!!  for ver 5.1
             ' *** Python Version Ready
@@ -434,7 +434,7 @@ Partial Module MOD_Seismic
         'version with echo and reference to MyI
         Public Shared Function KEFF_R_SHI(ByRef F As Double, ByRef C As Double, ByRef aX As Double, ByRef aY As Double,
                                    ByRef GZ1 As Double, ByRef isVALID As Boolean, ByRef tempECHO As String,
-                                  ByRef MySpaceS As String, ByRef MyI As ProjectInformation) As Double
+                                  ByRef MySpaceS As String, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             '12/07/2016
             isVALID = False
             Try

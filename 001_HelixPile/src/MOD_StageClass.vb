@@ -41,7 +41,7 @@ Module MOD_StageClass
 
         Public Name As String
         Public Converge As Double
-        Public SurfaceL() As Dpoint 'Final stage X-sgrade line
+        Public SurfaceL() As GraphDrawing2.DataPoint 'Final stage X-sgrade line
         Public Water As MODwater.GroundWaterStageData = New MODwater.GroundWaterStageData 'water top-of-wall elevations
         Public DR_Side As Integer 'un-braced drag force direction (used in UnSupported only)
         Public HelicalSettings As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings = New MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings
@@ -128,8 +128,8 @@ Module MOD_StageClass
         Public UseWallAxial As Boolean
         Public UseWallFS As Boolean
         Public FS_STR_Wall As Double
-        Public SlopeSurfaceIntermediate() As ModBorings.SurfaceLine
-        Public CustomSlopeSurface As List(Of ModBorings.SurfaceLine) = New List(Of ModBorings.SurfaceLine)
+        Public SlopeSurfaceIntermediate() As SurfaceLineModule.SurfaceLine
+        Public CustomSlopeSurface As List(Of SurfaceLineModule.SurfaceLine) = New List(Of ModBorings.SurfaceLine)
         Public OptionStoreIntermediateSlopes As Boolean 'option to store INTERMEDIATE slopes
         Public Stage_StartDate As Date
         Public Stage_EndDate As Date
@@ -311,7 +311,7 @@ Module MOD_StageClass
         Public FS_PILE_SHAFT As Double
         Public FS_PILE_BEARING As Double
         Public PileSTRcode As Integer
-        Public MyXML As MOD_XmlResults.MyXML_Result = New MOD_XmlResults.MyXML_Result
+        Public MyXML As FormulaFormatting.FractionBuilder = New MOD_XmlResults.MyXML_Result
         Public GeoTextileFS As MOD_Geogrids.GeotextileDesignFactors = New MOD_Geogrids.GeotextileDesignFactors 'holds the factors of safety for goetextile reinforcing in supported wall
 
         Public UPRESSL As New CustomPressureEnvelope

@@ -1,6 +1,6 @@
 Module MOD_StoneColumnAnalyzer
     Public Class StoneColumnAnalyzer
-        Function ColumnSegmentElasticCurve(ByRef so As MODsoils.Soil, ByRef sc As MODsoils.Soil, ByRef SigmaInit As Double, ByRef LoadInc As Double, ByRef MyC As MOD_StoneColumn.StoneColumn, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef dyMAX As Double) As Double
+        Function ColumnSegmentElasticCurve(ByRef so As MODsoils.Soil, ByRef sc As MODsoils.Soil, ByRef SigmaInit As Double, ByRef LoadInc As Double, ByRef MyC As StoneColumnCalculator.StoneColumn, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef dyMAX As Double) As Double
             Dim deltaY As Double
             Dim myRF As Double = 2.0
             Dim Dc As Double = MyC.D / 2
@@ -83,7 +83,7 @@ Module MOD_StoneColumnAnalyzer
         End Function
 
 
-        Sub ColumnSettlementForStressPoints(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef alphaE As Double,
+        Sub ColumnSettlementForStressPoints(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef alphaE As Double,
                                             ByRef MaxStress As Double, ByRef MySoils As List(Of MODsoils.Soil))
             ' Replaces any earlier results for this stress point.
             STRP.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
@@ -100,7 +100,7 @@ Module MOD_StoneColumnAnalyzer
 
 
         End Sub
-        Sub ColumnSettlementForStressPoints_DK(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef alphaE As Double,
+        Sub ColumnSettlementForStressPoints_DK(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef alphaE As Double,
                                             ByRef MaxStress As Double, ByRef MySoils As List(Of MODsoils.Soil))
             STRP.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
             Dim iP As Integer = 1
@@ -116,7 +116,7 @@ Module MOD_StoneColumnAnalyzer
 
 
         End Sub
-        Function ColumnSettlementForStressPoint(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef c As MOD_StoneColumn.StoneColumn, ByRef iP As Integer, ByRef alphaE As Double, ByRef MyI As MODprojectInfo.ProjectInformation,
+        Function ColumnSettlementForStressPoint(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef c As StoneColumnCalculator.StoneColumn, ByRef iP As Integer, ByRef alphaE As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                 ByRef MaxStress As Double, ByRef MySoils As List(Of MODsoils.Soil)) As MOD_HelicalPileResults.PYresponse
             Dim py As New MOD_HelicalPileResults.PYresponse
             Dim ColumnSegmentNumberOfIncrements As Double = 20
@@ -253,7 +253,7 @@ Module MOD_StoneColumnAnalyzer
             Return py
         End Function
         Function ReturnShDIFF(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iP As Integer, ByRef MySL As MODsoils.Soil, ByRef q As Double, ByRef Kac As Double, ByRef Kos As Double,
-                              ByRef KoSTAR As Double, ByRef delta_sVS As Double, ByRef alphaE As Double, ByRef DeltaSvOC As Double, ByRef DeltaSVoS As Double, ByRef SvOS As Double, ByRef J As Double, ByRef rGEO As Double, ByRef rC As Double, ByRef Estar1 As Double, ByRef Eoeds As Double, ByRef DeltaRC As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+                              ByRef KoSTAR As Double, ByRef delta_sVS As Double, ByRef alphaE As Double, ByRef DeltaSvOC As Double, ByRef DeltaSVoS As Double, ByRef SvOS As Double, ByRef J As Double, ByRef rGEO As Double, ByRef rC As Double, ByRef Estar1 As Double, ByRef Eoeds As Double, ByRef DeltaRC As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             ' The modulus is evaluated at the mid-increment stress SVeff + Δσ/2.
             Dim latStress As Double = STRP.SVeff(iP) + delta_sVS / 2
@@ -273,7 +273,7 @@ Module MOD_StoneColumnAnalyzer
 
         End Function
 
-        Function ReturnEoedsRef(ByRef MySL As MODsoils.Soil, ByRef svEFF As Double, ByRef LatStress As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Function ReturnEoedsRef(ByRef MySL As MODsoils.Soil, ByRef svEFF As Double, ByRef LatStress As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim _LatStress = (svEFF + LatStress) / 2
             If MySL.FR > 0 Then
                 Return MySL.Eoed * ((_LatStress + MyI.ConvC * MySL.c * cot(RAD(MySL.FR))) / MySL.Pref) ^ MySL.m
@@ -281,7 +281,7 @@ Module MOD_StoneColumnAnalyzer
                 Return MySL.Eoed * ((_LatStress + MyI.ConvC * MySL.c * 0) / MySL.Pref) ^ MySL.m
             End If
         End Function
-        Function ReturnERef(ByRef MySL As MODsoils.Soil, ByRef svEFF As Double, ByRef LatStress As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Function ReturnERef(ByRef MySL As MODsoils.Soil, ByRef svEFF As Double, ByRef LatStress As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim _LatStress = (svEFF + LatStress) / 2
             Dim ErefReturn As Double
             If MySL.FR > 0 Then
@@ -307,8 +307,8 @@ Module MOD_StoneColumnAnalyzer
             Return q / (Eoed * Math.Log10((svo + q) / svo))
         End Function
 
-        Function ColumnSettlementForStressPointRadialIncrease(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef c As MOD_StoneColumn.StoneColumn, ByRef iP As Integer, ByRef alphaE As Double,
-                                                              ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MaxStress As Double, ByRef MySoils As List(Of MODsoils.Soil)) As MOD_HelicalPileResults.PYresponse
+        Function ColumnSettlementForStressPointRadialIncrease(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef c As StoneColumnCalculator.StoneColumn, ByRef iP As Integer, ByRef alphaE As Double,
+                                                              ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MaxStress As Double, ByRef MySoils As List(Of MODsoils.Soil)) As MOD_HelicalPileResults.PYresponse
             Dim py As New MOD_HelicalPileResults.PYresponse
             Dim ColumnSegmentNumberOfIncrements As Double = 20
             Dim MySL As MODsoils.Soil = STRP.SL(iP)
@@ -503,7 +503,7 @@ Module MOD_StoneColumnAnalyzer
             b1 = SumY(1) / Sumxy(1, 1)
             c1 = SumY(2) / Sumxy(2, 2)
         End Sub
-        Function ReturnStoneColumnJ(ByRef c As MOD_StoneColumn.StoneColumn, ByRef P3 As MOD_3D_Project.Project3D_Deep) As Double
+        Function ReturnStoneColumnJ(ByRef c As StoneColumnCalculator.StoneColumn, ByRef P3 As MOD_3D_Project.Project3D_Deep) As Double
             ' Mode 0 takes J from the column. Mode 1 takes it from the geotextile with the
             ' matching tag, or falls back to the column's J, or to 1 when that is zero. Any other
             ' mode returns 0.

@@ -24,7 +24,7 @@ Module MOD_Strands
         ''' S is ByRef, so a list created here reaches the caller. The list is cleared first, and
         ''' the add order US, mm, CN becomes the combo box order.
         ''' </summary>
-        Public Sub SetDefaultStrands(ByRef S As List(Of SteelStrand), ByRef MyI As ProjectInformation)
+        Public Sub SetDefaultStrands(ByRef S As List(Of SteelStrand), ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             If S Is Nothing Then
                 S = New List(Of SteelStrand)
             End If
@@ -33,7 +33,7 @@ Module MOD_Strands
             Call SetDefaultMMwires(S, MyI)
             Call SetDefaultCNwires(S, MyI)
         End Sub
-        Public Sub SetDefaultUSwires(ByRef S As List(Of SteelStrand), ByRef MyI As ProjectInformation)
+        Public Sub SetDefaultUSwires(ByRef S As List(Of SteelStrand), ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim MySt As New SteelStrand
             ' A factor of 0.76748 gives 0.6 in: pi/4*0.6^2*0.76748 = 0.2170 in².
             MySt.SetStrandInch(0.6, MyI, 0.76748)
@@ -44,7 +44,7 @@ Module MOD_Strands
             MySt.R.Standard = 1
             S.Add(MySt)
         End Sub
-        Public Sub SetDefaultMMwires(ByRef S As List(Of SteelStrand), ByRef MyI As ProjectInformation)
+        Public Sub SetDefaultMMwires(ByRef S As List(Of SteelStrand), ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim MySt As New SteelStrand
             MySt.SetStrandMM(15.24, MyI, 0.76748)
             MySt.R.Standard = 2
@@ -63,7 +63,7 @@ Module MOD_Strands
         ''' <summary>
         ''' Tags the strands with one standard only and adds no extra standards.
         ''' </summary>
-        Public Sub SetDefaultMMwires(ByRef S As List(Of SteelStrand), ByRef MyI As ProjectInformation, ByVal MySTD As Integer)
+        Public Sub SetDefaultMMwires(ByRef S As List(Of SteelStrand), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MySTD As Integer)
             Dim MySt As New SteelStrand
             MySt.SetStrandMM(15.24, MyI, 0.76748)
             MySt.R.Standard = MySTD
@@ -73,7 +73,7 @@ Module MOD_Strands
             MySt.R.Standard = MySTD
             S.Add(MySt)
         End Sub
-        Public Sub SetDefaultCNwires(ByRef S As List(Of SteelStrand), ByRef MyI As ProjectInformation)
+        Public Sub SetDefaultCNwires(ByRef S As List(Of SteelStrand), ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim MySt As New SteelStrand
             MySt.SetStrandMM(9.5, MyI, 0.773114, "1x7-")
             MySt.R.Standard = 5
@@ -120,7 +120,7 @@ Module MOD_Strands
             MySt.R.Standard = 5
             S.Add(MySt)
         End Sub
-        Public Sub SetStrandInch(ByRef Dinch As Double, ByRef MyI As ProjectInformation, ByRef Aeff As Double)
+        Public Sub SetStrandInch(ByRef Dinch As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Aeff As Double)
             Dim MyD As Double = Dinch
             If MyI.UnitSystem = 1 Then
                 'lasciare cosi
@@ -136,7 +136,7 @@ Module MOD_Strands
             R.Name = Math.Round(Dinch, 3) & " in"
             AeffectPercent = Aeff
         End Sub
-        Public Sub SetStrandMM(ByRef Dmm As Double, ByRef MyI As ProjectInformation, ByRef Aeff As Double)
+        Public Sub SetStrandMM(ByRef Dmm As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Aeff As Double)
             ' For example, 15.24 mm becomes 1.524, which is the value unit system 2 keeps
             ' unchanged.
             Dim MyD As Double = Dmm / 10
@@ -150,7 +150,7 @@ Module MOD_Strands
             R.Name = Math.Round(Dmm, 1) & " mm"
             AeffectPercent = Aeff
         End Sub
-        Public Sub SetStrandMM(ByRef Dmm As Double, ByRef MyI As ProjectInformation, ByRef Aeff As Double, ByVal BaseName1 As String)
+        Public Sub SetStrandMM(ByRef Dmm As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Aeff As Double, ByVal BaseName1 As String)
             Dim MyD As Double = Dmm / 10
             If MyI.UnitSystem = 2 Then
                 'lasciare cosi

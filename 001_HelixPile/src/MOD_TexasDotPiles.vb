@@ -9,7 +9,7 @@ Module MOD_TexasDotPiles
         'Determine ultimate side resistance
         '-----------------------------
         Public Shared Function SideShearULT(ByRef S As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double,
-                                IsDrilled As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+                                IsDrilled As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim ReturnVal As Double
             ' Helpers receive 2 x Conv as their conv and multiply their chart values by it.
             Dim MaxSkin As Double = 2 * Conv
@@ -31,7 +31,7 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
 
-        Public Shared Function SideShearNsmaller100(ByRef S As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Public Shared Function SideShearNsmaller100(ByRef S As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim a As Double = 80
             Select Case S.SoilType
                 Case 1
@@ -69,7 +69,7 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
 
-        Public Shared Function SideShearHighNvals(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Public Shared Function SideShearHighNvals(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim ReturnVal As Double
             Dim inches As Double = InchesPer100BPF
             MyXML.Add_SimpleEqual("N", "tx.d", Math.Round(inches, 3), " inches per 100 blows from Texas Cone")
@@ -93,7 +93,7 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
 
-        Public Shared Function PointBearing(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Public Shared Function PointBearing(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim maxskin As Double = Conv * 2
             MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & GeneralInfo.UnitS)
             ' Exactly 100 bpf takes the penetration branch here (1200 / 100 = 12 inches), while
@@ -107,7 +107,7 @@ Module MOD_TexasDotPiles
             End If
         End Function
 
-        Public Shared Function PointBearingNsmaller100(ByRef S As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Public Shared Function PointBearingNsmaller100(ByRef S As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim a As Double = 18.6
             Select Case S.SoilType
                 Case 1
@@ -144,7 +144,7 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
 
-        Public Shared Function PointBearingHighNvals(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Public Shared Function PointBearingHighNvals(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim ReturnVal As Double
 
             Dim inches As Double = InchesPer100BPF
@@ -170,7 +170,7 @@ Module MOD_TexasDotPiles
         End Function
 
         Public Shared Function SideShearULT_Salman(ByRef S As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double,
-                               IsDrilled As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef MyRQD As Double, ByVal ForceHardShale As Boolean) As Double
+                               IsDrilled As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyRQD As Double, ByVal ForceHardShale As Boolean) As Double
             Dim ReturnVal As Double
             Dim MaxSkin As Double = 2 * Conv
             If Nval <= 100 Then
@@ -193,7 +193,7 @@ Module MOD_TexasDotPiles
         End Function
 
 
-        Public Shared Function SideShearHighNvals_Salman(ByRef MyRockType As Integer, ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef MyRQD As Double, ByVal ForceHardShale As Boolean) As Double
+        Public Shared Function SideShearHighNvals_Salman(ByRef MyRockType As Integer, ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyRQD As Double, ByVal ForceHardShale As Boolean) As Double
             ' Rock types 1, 5 and 7 have Salman side curves; every other type uses the standard
             ' high-blow chart.
             Select Case MyRockType
@@ -208,7 +208,7 @@ Module MOD_TexasDotPiles
             End Select
         End Function
 
-        Public Shared Function SideShearHighNvals_Limestone(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Public Shared Function SideShearHighNvals_Limestone(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim ReturnVal As Double
             Dim inches As Double = InchesPer100BPF
             MyXML.Add_SimpleEqual("N", "tx.d", Math.Round(inches, 3), " inches per 100 blows from Texas Cone")
@@ -232,7 +232,7 @@ Module MOD_TexasDotPiles
             End If
             Return ReturnVal
         End Function
-        Public Shared Function SideShearHighNvals_Sandstone(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Public Shared Function SideShearHighNvals_Sandstone(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim ReturnVal As Double
             Dim inches As Double = InchesPer100BPF
             MyXML.Add_SimpleEqual("N", "tx.d", Math.Round(inches, 3), " inches per 100 blows from Texas Cone")
@@ -254,7 +254,7 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
 
-        Public Shared Function SideShearHighNvals_HardShale(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Public Shared Function SideShearHighNvals_HardShale(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim ReturnVal As Double
             Dim inches As Double = InchesPer100BPF
             MyXML.Add_SimpleEqual("N", "tx.d", Math.Round(inches, 3), " inches per 100 blows from Texas Cone")
@@ -280,14 +280,14 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
         Public Shared Function SideShearHighNvals_WeatheredShale(ByRef conv As Double,
-                                                          ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+                                                          ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim ReturnVal As Double
             ' 1.8 = 3 x 0.6 for every penetration, so no cone reading is needed.
             ReturnVal = 1.7999999999999998 * conv
             MyXML.Add_SimpleEqual("t", "f.ult.Salman.WeatheredShale", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " independent of TXcone value")
             Return ReturnVal
         End Function
-        Public Shared Function SideShearHighNvals_Shale(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result,
+        Public Shared Function SideShearHighNvals_Shale(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                         ByRef RQD As Double, ByRef ForceHardShale As Boolean) As Double
             Dim ReturnVal As Double
             ' RQD is clamped to 0 through 100 so the interpolation stays between the weathered and
@@ -311,7 +311,7 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
 
-        Public Shared Function PointBearingHighNvals_Salman(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef MyRockType As Integer, ByRef MyRQD As Double,
+        Public Shared Function PointBearingHighNvals_Salman(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyRockType As Integer, ByRef MyRQD As Double,
                                                      ByVal ForceHardShale As Boolean) As Double
             ' Only shale and sandstone have Salman end-bearing curves here; limestone and all
             ' others use the standard chart.
@@ -336,7 +336,7 @@ Module MOD_TexasDotPiles
             End Select
         End Function
 
-        Public Shared Function PointBearingHighNvals_Sandstone(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Public Shared Function PointBearingHighNvals_Sandstone(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim ReturnVal As Double
             Dim inches As Double = InchesPer100BPF
             MyXML.Add_SimpleEqual("N", "tx.d", Math.Round(inches, 3), " inches per 100 blows from Texas Cone")
@@ -372,7 +372,7 @@ Module MOD_TexasDotPiles
             End If
             Return ReturnVal
         End Function
-        Public Shared Function PointBearingHighNvals_HardShale(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Public Shared Function PointBearingHighNvals_HardShale(ByRef InchesPer100BPF As Double, ByRef conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim inches As Double = InchesPer100BPF
             MyXML.Add_SimpleEqual("N", "tx.d", Math.Round(inches, 3), " inches per 100 blows from Texas Cone")
             If inches <= 2 Then
@@ -427,7 +427,7 @@ Module MOD_TexasDotPiles
             End If
         End Function
         Public Shared Function PointBearingHighNvals_WeatheredShale(ByRef conv As Double,
-                                                            ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+                                                            ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             ' 5.4 = 9 x 0.6; the x 2 in the report text comes from conv, which the callers in this
             ' class pass as twice the unit factor.
             Dim ReturnVal As Double = 5.3999999999999995 * conv
@@ -435,7 +435,7 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
 
-        Public Shared Function PointBearingSalman(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result,
+        Public Shared Function PointBearingSalman(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder,
                                             ByRef MyRQD As Double, ByVal ForceHardShale As Boolean) As Double
             Dim maxskin As Double = Conv * 2
             MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & GeneralInfo.UnitS)
@@ -456,8 +456,8 @@ Module MOD_TexasDotPiles
         ''' <summary>Determine ultimate side resistance from SalmanChapter 9 2024 Updates</summary>
         ''' <param name="DontLimitTCP">true if you do not want to limit TCP to a minimum of 2 inches</param>
         Public Shared Function SideShearULT_Salman2024(ByRef S As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double,
-                               IsDrilled As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef MyRQD As Double, ByRef REC As Double, ByVal ForceSoilQU As Boolean,
-                                                       ByRef MyI As MODprojectInfo.ProjectInformation, ByRef DontLimitTCP As Boolean) As Double
+                               IsDrilled As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyRQD As Double, ByRef REC As Double, ByVal ForceSoilQU As Boolean,
+                                                       ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DontLimitTCP As Boolean) As Double
             Dim ReturnVal As Double
             Dim MaxSkin As Double = 2 * Conv
             If Nval <= 100 Then
@@ -482,8 +482,8 @@ Module MOD_TexasDotPiles
             Return ReturnVal
         End Function
 
-        Public Shared Function PointBearingSalman2024(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result,
-                               ByRef MyRQD As Double, ByRef REC As Double, ByVal ForceSoilQu As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByVal DontLimitTCP As Boolean) As Double
+        Public Shared Function PointBearingSalman2024(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef Conv As Double, ByRef MyXML As FormulaFormatting.FractionBuilder,
+                               ByRef MyRQD As Double, ByRef REC As Double, ByVal ForceSoilQu As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal DontLimitTCP As Boolean) As Double
             Dim maxskin As Double = Conv * 2
             MyXML.Add_SimpleEqual("m", "tsf", Conv, " conversion factor from TSF to " & GeneralInfo.UnitS)
             If Nval < 100 Then
@@ -502,13 +502,13 @@ Module MOD_TexasDotPiles
         End Function
 
 
-        Public Shared Function Fs_RockSalman2024FromQu(ByRef s As MODsoils.Soil, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByVal DontLimitTCP As Boolean) As Double
+        Public Shared Function Fs_RockSalman2024FromQu(ByRef s As MODsoils.Soil, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByVal DontLimitTCP As Boolean) As Double
             ' Nval of -1 gives TCP = 12 / -1 * 100 = -1200; a negative TCP is what fs_Salman2024
             ' tests to choose its Qu-based equations.
             Return Fs_RockSalman2024FromTexasCone(s, -1, RQD1, REC1, MyI, MyXML, True, DontLimitTCP)
         End Function
 
-        Public Shared Function Fs_RockSalman2024FromTexasCone(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByVal ForceQUfromSoils As Boolean, ByVal DontLimitTCP As Boolean) As Double
+        Public Shared Function Fs_RockSalman2024FromTexasCone(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByVal ForceQUfromSoils As Boolean, ByVal DontLimitTCP As Boolean) As Double
             'note the equations here calculate violate units.  QU is input in KSF (US) and output in ksf (US or metric).  TCP uses inches
             'units (US)
 
@@ -581,13 +581,13 @@ Module MOD_TexasDotPiles
             Return returnVal
         End Function
 
-        Public Shared Function Fb_RockSalman2024FromQu(ByRef s As MODsoils.Soil, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByVal DontLimitTCP As Boolean) As Double
+        Public Shared Function Fb_RockSalman2024FromQu(ByRef s As MODsoils.Soil, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByVal DontLimitTCP As Boolean) As Double
             ' Nval of -1 gives TCP = -1200; a negative TCP is what fb_Salman2024 tests to choose
             ' its Qu-based equations.
             Return Fb_RockSalman2024FromTexasCone(s, -1, RQD1, REC1, MyI, True, MyXML, DontLimitTCP)
         End Function
 
-        Public Shared Function Fb_RockSalman2024FromTexasCone(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByVal ForceQUfromSoils As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByVal DontLimitTCP As Boolean) As Double
+        Public Shared Function Fb_RockSalman2024FromTexasCone(ByRef s As MODsoils.Soil, ByRef Nval As Double, ByRef RQD1 As Double, ByRef REC1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal ForceQUfromSoils As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByVal DontLimitTCP As Boolean) As Double
             'note the equations here calculate violate units.  QU is input in KSF (US) and output in ksf (US or metric).  TCP uses inches
             'units (US)
 
@@ -641,7 +641,7 @@ Module MOD_TexasDotPiles
             Return returnVal
         End Function
 
-        Public Shared Function TCP_penetrationInchesSalman(ByRef ROCKTYPE As Integer, ByRef Qun_ksf As Double, ByRef RQD As Double, ByRef MC As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Public Shared Function TCP_penetrationInchesSalman(ByRef ROCKTYPE As Integer, ByRef Qun_ksf As Double, ByRef RQD As Double, ByRef MC As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             'only RQD between 50 and 100
             'q in units_in (inches)
             Select Case ROCKTYPE
@@ -692,7 +692,7 @@ Module MOD_TexasDotPiles
         End Function
 
         Public Shared Function Qun_FromTCP(ByRef ROCKTYPE As Integer, ByRef TCP As Double, ByRef RQD As Double, ByRef REC As Double, ByRef MC As Double,
-                                           ByRef gd As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+                                           ByRef gd As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             'all units in inches
             Select Case ROCKTYPE
                 Case 1 'limestone
@@ -733,7 +733,7 @@ Module MOD_TexasDotPiles
         End Function
 
         Public Shared Function fs_Salman2024(ByRef ROCKTYPE As Double, ByRef TCP As Double, ByRef QUN As Double,
-                                ByRef RQD As Double, ByRef REC As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+                                ByRef RQD As Double, ByRef REC As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim C1 As Double
             Dim m1 As Double
             Dim m2 As Double
@@ -804,7 +804,7 @@ Module MOD_TexasDotPiles
         End Function
 
         Public Shared Function fb_Salman2024(ByRef ROCKTYPE As Double, ByRef TCP As Double, ByRef QUN As Double,
-                               ByRef RQD As Double, ByRef REC As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+                               ByRef RQD As Double, ByRef REC As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim R1 As Double
             Dim C1 As Double
             Dim m1 As Double

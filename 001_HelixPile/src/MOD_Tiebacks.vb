@@ -87,7 +87,7 @@ Module MOD_Tiebacks
     ''' non-empty Concrete, RebarSteel and SteelCodes tables and at least one design section; unlike
     ''' the constructor, it has no error trap.
     ''' </summary>
-    Public Sub SetDefaultTiebacks(ByRef MyI As ProjectInformation)
+    Public Sub SetDefaultTiebacks(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
         ' Entries past index 2 are dropped, and the first three are rebuilt below, so nothing is
         ' kept.
@@ -222,7 +222,7 @@ Module MOD_Tiebacks
         ''' section's steel codes. Under On Error Resume Next a failing line is skipped and the rest
         ''' still run, so a field whose line fails keeps its zero value.
         ''' </summary>
-        Public Sub New(ByRef MyI As ProjectInformation)
+        Public Sub New(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             'Constructor
             On Error Resume Next
 
@@ -557,13 +557,13 @@ Module MOD_Tiebacks
         ''' Force = FI × Afree × Fy × ConvE × ConvAE, floored at 0 and rounded to 2 places. FI =
         ''' 0.6, Afree = 1.13, Fy = 270 and factors of 1 give 183.06.
         ''' </summary>
-        Public Function TiebackFmax(ByRef MyI As ProjectInformation, ByRef FI As Double) As Double
+        Public Function TiebackFmax(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef FI As Double) As Double
             Return Math.Round(Math.Max(FI * Afree * Fy * MyI.ConvE * MyI.ConvAE, 0.0#), 2)
         End Function
         Public Function TiebackFall(ByRef R As Double, ByRef F As Double) As Double
             Return Math.Round(R * F, 2)
         End Function
-        Public Function Tieback_SetSxxZxxIxx(ByRef MyI As ProjectInformation)
+        Public Function Tieback_SetSxxZxxIxx(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
             '------
             ' Pipe section properties of the bar
@@ -585,7 +585,7 @@ Module MOD_Tiebacks
         ''' the far end, then the strand as a thin line from the far end back to the head. Lengths
         ''' are projected by cos(Angle) and split into plan directions by THETArad.
         ''' </summary>
-        Public Sub DrawPlan_Tieback(ByRef g As System.Drawing.Graphics, ByRef MySP As Support, ByRef MyTB As Tieback, ByRef MyStage As Integer, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Ycoord As Double, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByRef Xcoord As Double, ByRef THETArad As Double)
+        Public Sub DrawPlan_Tieback(ByRef g As System.Drawing.Graphics, ByRef MySP As Support, ByRef MyTB As Tieback, ByRef MyStage As Integer, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Ycoord As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xcoord As Double, ByRef THETArad As Double)
 
             Dim p As New System.Drawing.Pen(Color.DimGray)
             Dim f As System.Drawing.Font
@@ -687,7 +687,7 @@ Module MOD_Tiebacks
         ''' tieback each; an empty list prints the headers only. Returns 40 px plus 20 px per column
         ''' index up to nTu, so three tiebacks give 120.
         ''' </summary>
-        Public Function PrintTiebacks(ByVal MyTB() As Tieback, ByVal MyXo As Integer, ByVal MyYo As Integer, ByRef ev As System.Drawing.Printing.PrintPageEventArgs, ByRef MyInfo As ProjectInformation) As Integer
+        Public Function PrintTiebacks(ByVal MyTB() As Tieback, ByVal MyXo As Integer, ByVal MyYo As Integer, ByRef ev As System.Drawing.Printing.PrintPageEventArgs, ByRef MyInfo As ProjectInfoHelper.ProjectInfo2) As Integer
 
 
             '*************************************************************************
@@ -924,7 +924,7 @@ Module MOD_Tiebacks
                                     ByRef MyST As Stage, _
                                     ByRef GWT As GroundWaterStageData, ByVal MyB As Boring, _
                                     ByVal nF As Integer, ByRef MyU As Integer, _
-                                    ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, _
+                                    ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                     ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, _
                                     ByRef UseSlopeCodeB As Boolean, ByRef P3 As Project3D_Deep) As Double
 
@@ -1258,7 +1258,7 @@ Module MOD_Tiebacks
                                     ByRef MyST As Stage, _
                                     ByRef GWT As GroundWaterStageData, ByVal MyB As Boring, _
                                     ByRef MyU As Integer, _
-                                    ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, _
+                                    ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                     ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef P3 As Project3D_Deep) As Double
 
             '*****************************************************************
@@ -1320,7 +1320,7 @@ Module MOD_Tiebacks
                                      ByRef MyST As Stage, _
                                      ByRef GWT As GroundWaterStageData, ByVal MyB As Boring, _
                                     ByVal nF As Integer, ByRef MyU As Integer, _
-                                    ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, _
+                                    ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                      ByRef DS As DesignSection, ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, _
                                      ByRef P3 As Project3D_Deep) As Double
 
@@ -1595,7 +1595,7 @@ Module MOD_Tiebacks
                                                     ByRef MyST As Stage, _
                                                     ByRef GWT As GroundWaterStageData, ByVal MyB As Boring, _
                                                    ByVal nF As Integer, ByRef MyU As Integer, _
-                                                   ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, _
+                                                   ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                                      ByRef DS As DesignSection, ByRef UseSoilBonds As Boolean, _
                                             ByRef UseCustomLineMode As Boolean, _
                                             ByRef UseSlopeCodeB As Boolean, ByRef tempECHO As String, _

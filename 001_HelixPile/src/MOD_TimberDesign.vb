@@ -156,15 +156,15 @@ Module MOD_TimberDesign
             End If
             Return Clambda
         End Function
-        Public Function Vn(ByRef Av As Double, ByRef fv As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function Vn(ByRef Av As Double, ByRef fv As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             ' The 1.5 divisor is the peak-to-average shear stress ratio of a rectangle; A = 100,
             ' fv = 0.2 and ConvFY = 1 give 13.33.
             Return Av * fv * MyI.ConvFY / 1.5
         End Function
-        Public Function Mn_Section(ByRef Sxx As Double, ByRef fb As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function Mn_Section(ByRef Sxx As Double, ByRef fb As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Return Sxx * fb * MyI.ConvFY / (MyI.ConvLD)
         End Function
-        Public Function AASHTO_MnB_Rect(ByRef Selastic As Double, ByRef fb As Double, ByRef d As Double, ByRef b As Double, ByRef LeFeetOrM As Double, ByRef E As Double, ByRef MyI As ProjectInformation, Optional ByRef Kbe As Double = 0.76) As Double
+        Public Function AASHTO_MnB_Rect(ByRef Selastic As Double, ByRef fb As Double, ByRef d As Double, ByRef b As Double, ByRef LeFeetOrM As Double, ByRef E As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByRef Kbe As Double = 0.76) As Double
             'specifies how to calcualte L_E of Section. For sawn lumber the factors used in 4.4.2.2.2.i are used.
             Dim Le As Double
             ' This length-depth term is capped at 50, like Rbx and Rby.
@@ -179,7 +179,7 @@ Module MOD_TimberDesign
             Return Fbe * Selastic * CL * MyI.ConvFY / MyI.ConvLD
         End Function
 
-        Public Function PnRect(ByRef Asection As Double, ByRef Fc As Double, ByRef E As Double, ByRef d As Double, Le As Double, ByRef MyI As ProjectInformation, ByRef kCE As Double, ByRef c As Double) As Double
+        Public Function PnRect(ByRef Asection As Double, ByRef Fc As Double, ByRef E As Double, ByRef d As Double, Le As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef kCE As Double, ByRef c As Double) As Double
             'section type for sawn lumber except pile
             Dim Cp As Double
             Cp = AASHTO_Cp(Fc, kCE, E, d, Le, MyI, c)
@@ -227,20 +227,20 @@ Module MOD_TimberDesign
                     Return 0.8
             End Select
         End Function
-        Public Function PnPile(ByRef Asection As Double, ByRef Fc As Double, ByRef E As Double, ByRef d As Double, Le As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function PnPile(ByRef Asection As Double, ByRef Fc As Double, ByRef E As Double, ByRef d As Double, Le As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Ce As Double = 0.85
             Dim KcE As Double = 0.76
             Dim Cp As Double
             Cp = AASHTO_Cp(Fc, KcE, E, d, Le, MyI, Ce)
             Return Pn(Asection, Fc, MyI, Cp)
         End Function
-        Public Function Pn(ByRef Asection As Double, ByRef Fc As Double, ByRef MyI As ProjectInformation, ByRef Cp As Double) As Double
+        Public Function Pn(ByRef Asection As Double, ByRef Fc As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Cp As Double) As Double
             'Cp As Double ByRef Asection is the area of the section as defined in Art. 11.5
             'longitudinal buckling factor for axially loaded, intermediate solid and stress-laminated wood column determined as defined in Art. 11.5.3.2 (Equation 11.5.3.2-1)
             Return Asection * Fc * Cp * (MyI.ConvFY)
             'compressive strength of the member. Compressive strength Pn shall be determined as follows:
         End Function
-        Public Function AASHTO_Cp(ByRef Fc As Double, ByRef KcE As Double, ByRef E As Double, ByRef d As Double, Le As Double, ByRef MyI As ProjectInformation, ByRef c As Double) As Double
+        Public Function AASHTO_Cp(ByRef Fc As Double, ByRef KcE As Double, ByRef E As Double, ByRef d As Double, Le As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef c As Double) As Double
             'c as defined  in Art. 11.5.3.2; LRFD ADD 4.4.2.3.2 c=0.8 formo8n sawn wooad
             'Kc as defined  in Art. 11.5.2.4
             If Le = 0 Then Le = 0.0001
@@ -251,7 +251,7 @@ Module MOD_TimberDesign
             ' 0.8 give Cp of about 0.691, and the result never exceeds 1.
             Return Math.Min(((1 + Bcomp) / (2 * c)) - Math.Sqrt(((1 + Bcomp) / (2 * c)) ^ 2 - Bcomp / c), 1)
         End Function
-        Public Function AASHTO_FcE(ByRef KcE As Double, ByRef E As Double, ByRef d As Double, ByRef Le As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function AASHTO_FcE(ByRef KcE As Double, ByRef E As Double, ByRef d As Double, ByRef Le As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'The modulus of elasticity shall be reduced by the factors to account for material variability and 
             'wet service condition, as defined in Art. 11.5.2.5. Moreover, this reduced modulus may be further 
             'modified by the slenderness ratio SR. d or b is either the largest or smaller one of the dimensions 
@@ -262,23 +262,23 @@ Module MOD_TimberDesign
             'Bcomp shall not be taken as larger than 1.0
             Return Math.Min(Fce / Fc, 1)
         End Function
-        Public Function AASHTO_Rbx(ByRef Lx As Double, ByRef d As Double, ByRef b As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function AASHTO_Rbx(ByRef Lx As Double, ByRef d As Double, ByRef b As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'Rbx=slenderness ratio for buckling about the X coordinate (longer direction) length (in.) 
             'limited to a max Rb value of 50.
             'F1203 specifies At design, Rbx and Rby for both pile and sawn shall not exceed 50
             Return Math.Min(Math.Sqrt(Lx * MyI.ConvLD * d / (b ^ 2)), 50)
         End Function
-        Public Function AASHTO_Rby(ByRef Ly As Double, ByRef d As Double, ByRef b As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function AASHTO_Rby(ByRef Ly As Double, ByRef d As Double, ByRef b As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'Rbx=slenderness ratio for buckling about the Y coordinate (smaller direction) length (in.) 
             'limited to a max Rb value of 50.
             'F1203 specifies At design, Rbx and Rby for both pile and sawn shall not exceed 50
             Return Math.Min(Math.Sqrt(Ly * MyI.ConvLD * b / (d ^ 2)), 50)
         End Function
-        Function PnTension(ByRef Asection As Double, ByRef Ft As Double, ByRef MyI As ProjectInformation) As Double
+        Function PnTension(ByRef Asection As Double, ByRef Ft As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'Axially Loaded Tension Members
             Return Asection * Ft * MyI.ConvFY
         End Function
-        Public Sub AnalyzePost(ByRef SEC As TimberSection, ByRef MyL As BeamLoad, ByRef BC As Beam_Check, ByRef MyI As ProjectInformation, ByRef MAT As StructuralMaterial, ByRef TC As TimberDesignCode, ByRef IsCompMember As Boolean, ByRef IsTempMember As Boolean)
+        Public Sub AnalyzePost(ByRef SEC As TimberSection, ByRef MyL As BeamLoad, ByRef BC As Beam_Check, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As StructuralMaterial, ByRef TC As TimberDesignCode, ByRef IsCompMember As Boolean, ByRef IsTempMember As Boolean)
             ' WideFaceLoading is always passed as False here, so the wide-face size factors are
             ' never used from this path.
             Analyze(SEC.D, SEC.A, BC.Lx, MyL, BC, MyI, MAT, TC, SEC.b, SEC.SectionType, BC.Ly, IsCompMember, IsTempMember, False, SEC.GradeType, SEC.WoodType)
@@ -287,7 +287,7 @@ Module MOD_TimberDesign
         ''' Repeats the bending-strength steps of Analyze without running a check. A change to one
         ''' must be made in the other, or the two Fb values will differ.
         ''' </summary>
-        Public Function ReturnFb(ByRef d As Double, ByRef MyI As ProjectInformation, ByRef MAT As StructuralMaterial, ByRef TC As TimberDesignCode, ByRef b As Double, ByRef SectionType As Integer, ByVal IsCompressionMember As Boolean, ByVal IsTempMember As Boolean, Optional ByVal WideFaceLoading As Boolean = False, Optional ByVal GradeType As Integer = GradeType_SelectStructural, Optional ByVal WoodType As Integer = WoodType_General)
+        Public Function ReturnFb(ByRef d As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As StructuralMaterial, ByRef TC As TimberDesignCode, ByRef b As Double, ByRef SectionType As Integer, ByVal IsCompressionMember As Boolean, ByVal IsTempMember As Boolean, Optional ByVal WideFaceLoading As Boolean = False, Optional ByVal GradeType As Integer = GradeType_SelectStructural, Optional ByVal WoodType As Integer = WoodType_General)
             Dim FBx As Double
             FBx = MAT.Fb * TC.PHI_B
             Dim CKF1 As Double, CKF2 As Double, Fbo As Double, Cf_Fb As Double
@@ -310,7 +310,7 @@ Module MOD_TimberDesign
         ''' capacities into BC. The strength steps are repeated in ReturnFb and must stay in step
         ''' with it.
         ''' </summary>
-        Public Sub Analyze(ByRef d As Double, ByRef Asection As Double, ByRef LeX As Double, ByRef MyL As BeamLoad, ByRef BC As Beam_Check, ByRef MyI As ProjectInformation, ByRef MAT As StructuralMaterial, ByRef TC As TimberDesignCode, ByRef b As Double, ByRef SectionType As Integer, ByRef LeY As Double, ByVal IsCompressionMember As Boolean, ByVal IsTempMember As Boolean, Optional ByVal WideFaceLoading As Boolean = False, Optional ByVal GradeType As Integer = GradeType_SelectStructural, Optional ByVal WoodType As Integer = WoodType_General)
+        Public Sub Analyze(ByRef d As Double, ByRef Asection As Double, ByRef LeX As Double, ByRef MyL As BeamLoad, ByRef BC As Beam_Check, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As StructuralMaterial, ByRef TC As TimberDesignCode, ByRef b As Double, ByRef SectionType As Integer, ByRef LeY As Double, ByVal IsCompressionMember As Boolean, ByVal IsTempMember As Boolean, Optional ByVal WideFaceLoading As Boolean = False, Optional ByVal GradeType As Integer = GradeType_SelectStructural, Optional ByVal WoodType As Integer = WoodType_General)
             Dim FBx As Double, Fcx As Double, Fvx As Double, Ftx As Double
             ' Each base strength is multiplied by the code factor first; MAT.Fb = 2.0 with PHI_B =
             ' 0.85 gives 1.7.
@@ -442,7 +442,7 @@ Module MOD_TimberDesign
             BC.MaX = Mcap
             BC.MaY = Mcapy
         End Sub
-        Public Function AASHTO_STR_CHECK_TENSION(ByRef d As Double, ByRef Pu As Double, ByRef Mu As Double, ByRef Pr As Double, ByRef Mr As Double, ByRef Mrr As Double, ByRef MyI As ProjectInformation, ByRef Mcap As Double) As Double
+        Public Function AASHTO_STR_CHECK_TENSION(ByRef d As Double, ByRef Pu As Double, ByRef Mu As Double, ByRef Pr As Double, ByRef Mr As Double, ByRef Mrr As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Mcap As Double) As Double
             Dim stRESSchECK As Double, Mcap1 As Double, Mcap2 As Double
             ' Two checks are made. The first is the linear sum of abs(P)/Pr and M/Mr. The second
             ' subtracts d times Pu over 6 from Mu, which adds to it because Pu is negative. With
@@ -461,7 +461,7 @@ Module MOD_TimberDesign
             ' Remaining capacity never goes below zero, even when the ratio already exceeds 1.
             Mcap = Math.Max(Mcap, 0)
         End Function
-        Public Function AASHTO_STR_CHECK_COMP(ByRef Pu As Double, ByRef Mu As Double, ByRef Pr As Double, ByRef Mr As Double, ByRef Fce As Double, ByRef Asection As Double, ByRef MyI As ProjectInformation, ByRef Mcap As Double) As Double
+        Public Function AASHTO_STR_CHECK_COMP(ByRef Pu As Double, ByRef Mu As Double, ByRef Pr As Double, ByRef Mr As Double, ByRef Fce As Double, ByRef Asection As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Mcap As Double) As Double
             ' The axial ratio is squared, and the moment is amplified by 1/(1 - Pu/Pe) with Pe =
             ' Fce times A times ConvFY. Pu 50, Pr 100, Pe 200, Mu 30 and Mr 100 give 0.25 + 30/75
             ' = 0.65 and Mcap = 0.75 times 75 = 56.25. Once Pu passes Pe the moment term turns
@@ -470,7 +470,7 @@ Module MOD_TimberDesign
             Mcap = (1 - (Pu / Pr) ^ 2) * (Mr * (1 - Pu / (Fce * Asection * MyI.ConvFY)))
             Mcap = Math.Max(Mcap, 0)
         End Function
-        Public Function AASHTO_STR_CHECK_COMP_RECT(ByRef Pu As Double, ByRef MuX As Double, ByRef MuY As Double, ByRef Pr As Double, ByRef MrX As Double, ByRef MrY As Double, ByRef FceX As Double, ByRef Asection As Double, ByRef FceY As Double, ByRef MyI As ProjectInformation, ByRef McapX As Double, ByRef McapY As Double, ByRef MrxBE As Double) As Double
+        Public Function AASHTO_STR_CHECK_COMP_RECT(ByRef Pu As Double, ByRef MuX As Double, ByRef MuY As Double, ByRef Pr As Double, ByRef MrX As Double, ByRef MrY As Double, ByRef FceX As Double, ByRef Asection As Double, ByRef FceY As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef McapX As Double, ByRef McapY As Double, ByRef MrxBE As Double) As Double
             ' Same form for each axis. The weak-axis denominator also subtracts (MuX/MrxBE)
             ' squared, so strong-axis bending against low lateral stability enlarges the MuY term.
             AASHTO_STR_CHECK_COMP_RECT = (((Pu / Pr) ^ 2)) + (MuX / (MrX * (1 - Pu / (FceX * Asection * MyI.ConvFY)))) + MuY / (MrY * (1 - Pu / (FceY * Asection * MyI.ConvFY) - (MuX / MrxBE) ^ 2))
@@ -482,7 +482,7 @@ Module MOD_TimberDesign
             McapY = (1 - (Pu / Pr) ^ 2 - MuX / (MrX * (1 - Pu / (FceX * Asection * MyI.ConvFY)))) * (MrY * (1 - Pu / (FceY * Asection * MyI.ConvFY)))
             McapY = Math.Max(McapY, 0)
         End Function
-        Public Function AASHTO_STR_CHECK_TENSION_RECT(ByRef d As Double, ByRef b As Double, ByRef Pu As Double, ByRef MuX As Double, ByRef MuY As Double, ByRef Pr As Double, ByRef MrX As Double, ByRef MrrX As Double, ByRef MrY As Double, ByRef MrrY As Double, ByRef MyI As ProjectInformation, ByRef McapX As Double, ByRef McapY As Double) As Double
+        Public Function AASHTO_STR_CHECK_TENSION_RECT(ByRef d As Double, ByRef b As Double, ByRef Pu As Double, ByRef MuX As Double, ByRef MuY As Double, ByRef Pr As Double, ByRef MrX As Double, ByRef MrrX As Double, ByRef MrY As Double, ByRef MrrY As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef McapX As Double, ByRef McapY As Double) As Double
             Dim stRESSchECK As Double, Mcapx1 As Double, Mcapx2 As Double, BETA As Double
             ' BETA stays 0 when MuY is 0. Then cos is 1 and sin is 0, so only the d part of the
             ' d/6 offset counts.
@@ -506,7 +506,7 @@ Module MOD_TimberDesign
             McapY = Math.Max(McapY, 0)
         End Function
 
-        Public Function Cf_SizeEffectFactorFbo(ByRef d As Double, ByRef b As Double, ByVal GradeType As Integer, ByRef WideFaceLoading As Boolean, ByRef Fbo As Double, ByRef MyI As ProjectInformation, ByRef WoodType As Integer) As Double
+        Public Function Cf_SizeEffectFactorFbo(ByRef d As Double, ByRef b As Double, ByVal GradeType As Integer, ByRef WideFaceLoading As Boolean, ByRef Fbo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef WoodType As Integer) As Double
             'NY CODE Section 4.4.5.B.5
             Dim [DIM] As Double, DIMx As Double, Fb As Double
             [DIM] = d
@@ -553,7 +553,7 @@ Module MOD_TimberDesign
                     Return Cf
             End Select
         End Function
-        Public Function Cf_SizeEffectFactorFco(ByRef d As Double, ByRef b As Double, ByVal GradeType As Integer, ByRef WideFaceLoading As Boolean, ByRef Fbo As Double, ByRef MyI As ProjectInformation, ByRef WoodType As Integer) As Double
+        Public Function Cf_SizeEffectFactorFco(ByRef d As Double, ByRef b As Double, ByVal GradeType As Integer, ByRef WideFaceLoading As Boolean, ByRef Fbo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef WoodType As Integer) As Double
             'NY CODE Section 4.4.5.B.??
             Dim [DIM] As Double, DIMx As Double, Fb As Double
             [DIM] = d
@@ -595,7 +595,7 @@ Module MOD_TimberDesign
                     Return Cf
             End Select
         End Function
-        Public Function Cf_SizeEffectFactorFto(ByRef d As Double, ByRef b As Double, ByVal GradeType As Integer, ByRef WideFaceLoading As Boolean, ByRef Fbo As Double, ByRef MyI As ProjectInformation, ByRef WoodType As Integer) As Double
+        Public Function Cf_SizeEffectFactorFto(ByRef d As Double, ByRef b As Double, ByVal GradeType As Integer, ByRef WideFaceLoading As Boolean, ByRef Fbo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef WoodType As Integer) As Double
             'NY CODE Section 4.4.5.B.??
             Dim [DIM] As Double, DIMx As Double, Fb As Double
             [DIM] = d
@@ -638,7 +638,7 @@ Module MOD_TimberDesign
                     Return Cf
             End Select
         End Function
-        Public Function AASHTO_Cm_WetServiceFactorFbo(ByRef d As Double, ByRef Fbo As Double, ByRef Cf As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function AASHTO_Cm_WetServiceFactorFbo(ByRef d As Double, ByRef Fbo As Double, ByRef Cf As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'B.11.3.2 Adjustment by Stress Class and Moisture Content
             'Cf is supposed to be calculated with Fbo
             Dim [DIM] As Double, Fb As Double
@@ -661,7 +661,7 @@ Module MOD_TimberDesign
                 End If
             End If
         End Function
-        Public Function AASHTO_Cm_WetServiceFactorFco(ByRef d As Double, ByRef Fco As Double, ByRef Cf As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function AASHTO_Cm_WetServiceFactorFco(ByRef d As Double, ByRef Fco As Double, ByRef Cf As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'B.11.3.2 Adjustment by Stress Class and Moisture Content
             'Cf is supposed to be calculated with Fco
             Dim [DIM] As Double, Fb As Double
@@ -709,7 +709,7 @@ Module MOD_TimberDesign
         ''' picks when OptAsk is set. A return of -1 means no candidate passed.
         ''' </summary>
         Public Function Optimize(ByRef T1 As List(Of TimberSection), ByRef SEC As TimberSection, ByRef MyL As BeamLoad, ByRef BC As Beam_Check,
-            ByRef MyI As ProjectInformation, ByRef TC As TimberDesignCode, ByRef FS_LL As Double, ByRef MyDescribe As String, ByVal OptAsk As Boolean, ByVal IsCompMember As Boolean, ByVal IsTempMember As Boolean, ByRef Timber() As StructuralMaterial) As Integer
+            ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef TC As TimberDesignCode, ByRef FS_LL As Double, ByRef MyDescribe As String, ByVal OptAsk As Boolean, ByVal IsCompMember As Boolean, ByVal IsTempMember As Boolean, ByRef Timber() As StructuralMaterial) As Integer
             Dim lINT As Integer = T1.Count - 1
             Dim BCC(lINT) As Beam_Check
             Dim I As Integer

@@ -18,7 +18,7 @@ Module MOD_WMATA
         ''' exposed height MaxH and the horizontal limit xLIM1 of the influence zone. DR_SIDE &lt;=
         ''' 0 casts the search ray at 135 degrees, otherwise at 45 degrees.
         ''' </summary>
-        Public Shared Function FindMaxElevationWithinInfluenceLine(ByRef MyN As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef MyI As ProjectInformation, ByRef MaxH As Double, ByRef xLIM1 As Double, ByRef P3 As Project3D_Deep) As Double
+        Public Shared Function FindMaxElevationWithinInfluenceLine(ByRef MyN As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MaxH As Double, ByRef xLIM1 As Double, ByRef P3 As Project3D_Deep) As Double
             Dim Ysur As Double = Y_Surface(MyW.x, ST)
             ' Clamping to the surface keeps MaxH at zero, never negative, when the wall bottom
             ' lies above ground.
@@ -274,7 +274,7 @@ Module MOD_WMATA
 
 
         'TESTED
-        Public Shared Sub CalculateStripSurcharge(ByRef S As Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateStripSurcharge(ByRef S As Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
 
             ' Builds the default influence zone, then delegates.
             Dim YLIM1 As Double
@@ -284,7 +284,7 @@ Module MOD_WMATA
             Call CalculateStripSurcharge(S, MyN, DR_SIDE, ST, MyW, DS, tempUserCode, SoilCaseIndx, UseStandardFactorB, StandardFactor, LF, A3, P3)
 
         End Sub
-        Public Shared Sub CalculateStripSurcharge(ByRef S As Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlidingSurface, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateStripSurcharge(ByRef S As Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlidingSurface, ByRef P3 As Project3D_Deep)
 
             Dim ITOP As Integer
             Dim y3Dmin, y3Dmax As Double
@@ -322,7 +322,7 @@ Module MOD_WMATA
 
 
         'tested
-        Public Shared Sub CalculateLineLoad(ByRef S As LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateLineLoad(ByRef S As LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
 
             Dim A3 As New SlidingSurface
             Dim YLIM1 As Double
@@ -331,7 +331,7 @@ Module MOD_WMATA
 
         End Sub
 
-        Public Shared Sub CalculateLineLoad(ByRef S As LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlidingSurface, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateLineLoad(ByRef S As LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlidingSurface, ByRef P3 As Project3D_Deep)
 
             Dim ITOP As Integer
             If S.IsOnWall Then Exit Sub
@@ -359,7 +359,7 @@ Module MOD_WMATA
 
         End Sub
 
-        Public Shared Sub CalculateFootingLoad(ByRef F As Footing, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef y3Dmin As Double, ByRef y3Dmax As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateFootingLoad(ByRef F As Footing, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef y3Dmin As Double, ByRef y3Dmax As Double, ByRef P3 As Project3D_Deep)
 
             Dim A3 As New SlidingSurface
             Dim YLIM1 As Double

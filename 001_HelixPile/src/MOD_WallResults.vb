@@ -648,7 +648,7 @@ Module MOD_WallResults
         ''' Row 0 holds the headers, and row k holds node k - 1. With no elevations, only the header
         ''' row is returned.
         ''' </summary>
-        Function GenerateEnvelopeCustomTable(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef MyI As ProjectInformation, OptPerUnitL As Boolean, OptGenUltimate As Boolean, ByRef DS As DesignSection) As String(,)
+        Function GenerateEnvelopeCustomTable(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, OptPerUnitL As Boolean, OptGenUltimate As Boolean, ByRef DS As DesignSection) As String(,)
             Dim Myelements As Integer = -1
             If RES.EL IsNot Nothing Then Myelements = RES.EL.GetUpperBound(0)
             Dim iTotRows As Integer = 1 + Myelements
@@ -1474,7 +1474,7 @@ hell_2:         SmoothingBoolean = False
         Public MenvPglobal() As Double, MenvNglobal() As Double
         Public VIenvGlobalP() As Double, VJenvGlobalP() As Double
         Public VIenvGlobalN() As Double, VJenvGlobalN() As Double
-        Public MyXML(,) As MyXML_Result
+        Public MyXML(,) As FormulaFormatting.FractionBuilder
         Public WallItemIndex As Integer = 0
         Function Nd() As Integer
             Return EL.GetUpperBound(0)

@@ -19,7 +19,7 @@ Partial Module MOD_WavePressures
                                           ByRef DS As DesignSection,
                                           ByRef Wres As WallResults,
                                           ByRef ELW As Double, ByRef EL_SUR As Double,
-                                          ByRef MyXML As MyXML_Result,
+                                          ByRef MyXML As FormulaFormatting.FractionBuilder,
                                           ByRef MySIDE As Integer, ByRef P3 As Project3D_Deep) As Integer
 
             Dim MyST As Stage = DS.Stages(MyN)
@@ -136,7 +136,7 @@ Partial Module MOD_WavePressures
                 Exit Function
             End If
         End Function
-        Public Function Qwh_Allsop(ByRef SLOPE As Double, ByRef pg_water As Double, ByRef Hsi As Double, ByRef d As Double, ByRef MyXML As MyXML_Result) As Double
+        Public Function Qwh_Allsop(ByRef SLOPE As Double, ByRef pg_water As Double, ByRef Hsi As Double, ByRef d As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
 
             ' A SLOPE of 0.02 is 1 in 50. The flatter case uses the larger exponent. With d = 5
             ' and Hsi = 2, (Hsi/d) is 0.4, and the factor is about 0.040 here against 0.077 in the
@@ -155,7 +155,7 @@ Partial Module MOD_WavePressures
 
         Public Function Qwh_Cuomo_2010(ByRef pg_water As Double,
                                        ByRef hb As Double, ByRef d As Double, ByRef Hmo As Double, ByRef Lhs As Double, ByRef cr_1 As Double,
-                                       ByRef MyXML As MyXML_Result) As Double
+                                       ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             'HB the depth above the berm is  Hs (hwater above berm) 
             'Hmo 1-spectral zero order moment of water surface (equal to Hs for narrow spectrum assumed here) 
             'd the depth  in front of berm by CUR it is usually 10% larger than bslope toe nNWT 2538 The Cuomo resutls extended to 0.8m wave heights (clause 5.3.2 dissertation March 2010)   
@@ -165,7 +165,7 @@ Partial Module MOD_WavePressures
             If Not MyXML Is Nothing Then MyXML.Add_SimpleEqual("Q", "wh", " g.water Hmo Lhs (1 - Abs(hb - d)/d) cr.1 ^ 1.65= " & Math.Round(Qwh_Cuomo_2010, 4), " impact force from Cuomo 2020 Hmo between 0.2m And 0.7m")
 
         End Function
-        Public Function Lamda_SL_GODA(ByRef alpha_rad As Double, ByRef Hwave As Double, ByRef Lwave As Double, ByRef MyXML As MyXML_Result) As Double
+        Public Function Lamda_SL_GODA(ByRef alpha_rad As Double, ByRef Hwave As Double, ByRef Lwave As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             'EM 1110-2-1100 SECTION VI-5-5 WAVE PRESSURES AGAINST SLOPING WALLS SLOPE
             Dim LSL1 As Double = Math.Sin(alpha_rad) ^ 2
             ' The cosine argument is capped at 1 rad. With the 23 coefficient, v2 can never exceed
@@ -201,7 +201,7 @@ Partial Module MOD_WavePressures
                 Lamda_SL_GODA = 1
             End If
         End Function
-        Public Function Lamda_Lv_GODA(ByRef dc As Double, ByRef Hwave As Double, ByRef Lwave As Double, ByRef MyXML As MyXML_Result) As Double
+        Public Function Lamda_Lv_GODA(ByRef dc As Double, ByRef Hwave As Double, ByRef Lwave As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             ' With dc = 1 and L = 50, V1 is 1.32.
             Dim LambdaV1 As Double = 1.1 + 11 * dc / Lwave
             ' The max with 1.1 only matters when dc is negative. Continuing the example, H = 3
@@ -224,7 +224,7 @@ Partial Module MOD_WavePressures
         ''' MyXML is used without a Nothing check here, so it must be set. A zero hwaterFar makes m
         ''' Infinity, and the result is then 0.8.
         ''' </summary>
-        Public Function RoubleMount_Lamda1_Takahashi(ByRef Hdes As Double, ByRef hwaterFar As Double, ByRef MyXML As MyXML_Result) As Double
+        Public Function RoubleMount_Lamda1_Takahashi(ByRef Hdes As Double, ByRef hwaterFar As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             'MULTIPLE PILE GROUP WALLS page 334 via nCWT 2538 page
             'large rubble mounds
             'Hdes incident significant wave height at 20 wave length distance from structure  in /m 

@@ -5,7 +5,7 @@ Partial Module MOD_WavePressures
         '-------------------------------------------------------------
         '---- CALCULATION OF OVERTOPPING RATE
 
-        Function OvertopFlowRate(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef FT As Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As MyXML_Result, ByRef MySIDE As Integer, ByRef EQ_USED As Integer, ByRef PTFT As List(Of Node3D)) As Double
+        Function OvertopFlowRate(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef FT As Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MySIDE As Integer, ByRef EQ_USED As Integer, ByRef PTFT As List(Of Node3D)) As Double
             EQ_USED = 0
             ' Zero or less means overtopping is not calculated: the sentinel -1 is returned and
             ' EQ_USED stays 0. A steep foreshore returns -2 further down, so callers can tell the
@@ -218,7 +218,7 @@ Partial Module MOD_WavePressures
                 c.Items.Add(OverTopMethodString(i))
             Next
         End Sub
-        Public Function q_EQ_6_49(ByRef Hmo1 As Double, ByRef Rc As Double, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result) As Double
+        Public Function q_EQ_6_49(ByRef Hmo1 As Double, ByRef Rc As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             ' This is the dimensionless rate times sqrt(g Hmo^3) in metres, times 1000, giving
             ' litres per second per metre. Example: Rc/Hmo = 1 and Hmo = 1 m give 0.054 *
             ' exp(-2.656) * 3.132 * 1000, about 11.9.
@@ -229,21 +229,21 @@ Partial Module MOD_WavePressures
 
             Return rat
         End Function
-        Function SQRTgHmo3(ByRef Hmo1 As Double, ByRef MyI As ProjectInformation) As Double
+        Function SQRTgHmo3(ByRef Hmo1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             Dim Hmo As Double = Hmo1
             ' UnitSystem 1 converts feet to metres, so every q is metric and g is always 9.81.
             ' Rc/Hmo needs no conversion because it is a ratio.
             If MyI.UnitSystem = 1 Then Hmo *= 0.3048
             Return Math.Sqrt(9.81 * Hmo ^ 3)
         End Function
-        Public Function q_EQ_6_50(ByRef Hmo1 As Double, ByRef Rc As Double, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result) As Double
+        Public Function q_EQ_6_50(ByRef Hmo1 As Double, ByRef Rc As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim rat As Double
             rat = 0.062 * Math.Exp(-(2.61 * Rc / Hmo1))
             rat *= SQRTgHmo3(Hmo1, MyI) * 1000
             If MyXML IsNot Nothing Then MyXML.Add_SimpleEqual("q", "overtop", "0.062 Exp(-(2.61 Rc/Hmo)) (g.acc hmo.meters^3)^0.5 *1000 = " & Math.Round(rat, 2), " liters per second, Eq. 6-50")
             Return rat
         End Function
-        Public Function q_EQ_6_51(ByRef Hmo1 As Double, ByRef Rc As Double, ByRef h As Double, ByRef s_mo As Double, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result) As Double
+        Public Function q_EQ_6_51(ByRef Hmo1 As Double, ByRef Rc As Double, ByRef h As Double, ByRef s_mo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim rat As Double = Rc / Hmo1
             ' The ratio is clamped to 0.101 to 1.3499. Example: Rc/Hmo = 2 is evaluated as 1.3499.
             rat = Math.Max(0.101, rat)
@@ -256,7 +256,7 @@ Partial Module MOD_WavePressures
             End If
             Return Answer
         End Function
-        Public Function q_EQ_6_52(ByRef Hmo1 As Double, ByRef Rc As Double, ByRef h As Double, ByRef s_mo As Double, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result) As Double
+        Public Function q_EQ_6_52(ByRef Hmo1 As Double, ByRef Rc As Double, ByRef h As Double, ByRef s_mo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim rat As Double = Rc / Hmo1
             ' Ratios below 1.35 are raised to 1.35, so rat^-3 never exceeds about 0.41.
             rat = Math.Max(1.35, rat)
@@ -268,7 +268,7 @@ Partial Module MOD_WavePressures
             End If
             Return Answer
         End Function
-        Public Function q_EQ_6_53(ByRef Hmo1 As Double, ByRef Rc As Double, ByRef s_mo As Double, ByRef d As Double, ByRef h As Double, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result) As Double
+        Public Function q_EQ_6_53(ByRef Hmo1 As Double, ByRef Rc As Double, ByRef s_mo As Double, ByRef d As Double, ByRef h As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim rat As Double = Rc / Hmo1
             ' Only an upper cap is applied here, unlike 6-51, which also has a floor.
             rat = Math.Min(1.34999, rat)
@@ -281,7 +281,7 @@ Partial Module MOD_WavePressures
             End If
             Return Answer
         End Function
-        Public Function q_EQ_6_54(ByRef Hmo1 As Double, ByRef Rc As Double, ByRef s_mo As Double, ByRef d As Double, ByRef h As Double, ByRef MyI As ProjectInformation, ByRef MyXML As MyXML_Result) As Double
+        Public Function q_EQ_6_54(ByRef Hmo1 As Double, ByRef Rc As Double, ByRef s_mo As Double, ByRef d As Double, ByRef h As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim rat As Double = Rc / Hmo1
             rat = Math.Max(1.35, rat)
             Dim Answer As Double = 1.3 * (d / h) ^ 0.5 * 0.014 * (Hmo1 / (h * s_mo)) ^ 0.5 * ((rat) ^ -3)
@@ -338,7 +338,7 @@ Partial Module MOD_WavePressures
             End Select
 
         End Function
-        Shared Function Tp_ASCE7_22_Equation539(ByRef MyI As ProjectInformation, ByRef Hdesign As Double) As Double
+        Shared Function Tp_ASCE7_22_Equation539(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Hdesign As Double) As Double
             'Simplify to Tp=12.1(hdesign/g)^0.5
             Dim g As Double = 32.2
             ' UnitSystem above 1 uses metric g, otherwise 32.2 ft/s2, and Hdesign must be in the
@@ -346,7 +346,7 @@ Partial Module MOD_WavePressures
             If MyI.UnitSystem > 1 Then g = 9.81
             Return 12.1 * Math.Sqrt(Hdesign / g)
         End Function
-        Shared Function WaveLength_ASCE7_22(ByRef MyI As ProjectInformation, ByRef df As Double, ByRef Tp As Double) As Double
+        Shared Function WaveLength_ASCE7_22(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef df As Double, ByRef Tp As Double) As Double
             Dim g As Double = 32.2
             If MyI.UnitSystem > 1 Then g = 9.81
 
@@ -356,7 +356,7 @@ Partial Module MOD_WavePressures
             Return g * Tp ^ 2 / (2 * Math.PI) * (1 - Math.Exp(-(2 * Math.PI / Tp * Math.Sqrt(df / g)) ^ 2.5)) ^ 0.4
 
         End Function
-        Public Function Tp_ASCE7_22(ByRef MyI As ProjectInformation, ByRef ASCE_METHOD1 As Integer) As Double
+        Public Function Tp_ASCE7_22(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ASCE_METHOD1 As Integer) As Double
 
             Select Case ASCE_METHOD1
                 ' Methods 2 and 3 return the stored Tp. All others derive Tp from the Hdesign
@@ -389,7 +389,7 @@ Partial Module MOD_WavePressures
             Return 1.4 * dPILE
 
         End Function
-        Shared Function FwaveVerticalPile_ASCE7_NonBreaking(ByRef MyI As ProjectInformation, ByRef gWater As Double, ByRef Hdesign As Double, ByRef Dpile As Double, ByVal IsRect As Boolean) As Double
+        Shared Function FwaveVerticalPile_ASCE7_NonBreaking(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef gWater As Double, ByRef Hdesign As Double, ByRef Dpile As Double, ByVal IsRect As Boolean) As Double
             Dim coefCd As Double = 0.5
             Dim coef_Cp As Double = 0.7
             'coef_Cp For nonSQUARE is 0.7 and 2.25 for square.
@@ -402,7 +402,7 @@ Partial Module MOD_WavePressures
             Return coefCd * coef_Cp * gWater * MyI.ConvG * Hdesign ^ 2 * Dpile
         End Function
 
-        Shared Function FwaveVerticalPile_ASCE7_Breaking(ByRef MyI As ProjectInformation, ByRef gWater As Double, ByRef Hdesign As Double, ByRef Dpile As Double, ByVal IsRect As Boolean) As Double
+        Shared Function FwaveVerticalPile_ASCE7_Breaking(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef gWater As Double, ByRef Hdesign As Double, ByRef Dpile As Double, ByVal IsRect As Boolean) As Double
             '6.29 
             Dim coefCd As Double = 0.5
             Dim coef_Cp As Double = 1.75

@@ -172,8 +172,8 @@ Partial Module MOD_WavePressures
         Public Function Return_ho(ByRef Method As Integer, ByRef Hinc As Double,
                                   ByRef d_water As Double, ByRef Hwave As Double,
                                   ByRef Lwave As Double,
-                                  ByRef myxml As MOD_XmlResults.MyXML_Result,
-                                  ByRef d_water_front As Double, ByRef MyI As ProjectInformation) As Double
+                                  ByRef myxml As FormulaFormatting.FractionBuilder,
+                                  ByRef d_water_front As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             ' The returned ho is unrounded. Only the report shows values rounded to 3 decimals.
             ' MyI is used only when myxml is not Nothing, so both may be Nothing for a silent
@@ -235,7 +235,7 @@ Partial Module MOD_WavePressures
         ''' This gives the same result as the Case Else branch of Return_ho, labelled as low-wave ho
         ''' in the report.
         ''' </summary>
-        Public Function Return_ho_Sainflou_McConnell(ByRef Hinc As Double, ByRef Lwave As Double, ByRef d_water_Front As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef MyI As ProjectInformation) As Double
+        Public Function Return_ho_Sainflou_McConnell(ByRef Hinc As Double, ByRef Lwave As Double, ByRef d_water_Front As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
 
             Dim ho1 As Double = (Math.PI * Hinc ^ 2) / Lwave

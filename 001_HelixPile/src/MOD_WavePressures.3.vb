@@ -13,8 +13,8 @@ Partial Module MOD_WavePressures
                            ByRef pg_water As Double,
                            ByRef Hlocal As Double, ByRef Hinc As Double,
                            ByRef d_water As Double, ByRef Hwave As Double, ByRef Lwave As Double,
-                           ByRef MyXML As MOD_XmlResults.MyXML_Result,
-                           ByRef MyI As ProjectInformation) As Double
+                           ByRef MyXML As FormulaFormatting.FractionBuilder,
+                           ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             ' The methods differ in the height used and in the cosh argument. Method 1 uses 2
             ' Hlocal and pi d/L, methods 2 and 3 use Hinc and Hinc twice with 2 pi d/L, and method
@@ -77,7 +77,7 @@ Partial Module MOD_WavePressures
         ''' <param name="Hd">the wave height at the retaining wall</param>
         ''' <param name="pg_water">the weight of water</param>
         ''' <param name="d_water">The difference in height between TWL and base of retaining wall</param>
-        Function SainFlou_p1_Alt(ByRef pg_water As Double, ByRef Hd As Double, ByRef ho As Double, ByRef d_water As Double, ByRef po As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef MyI As ProjectInformation) As Double
+        Function SainFlou_p1_Alt(ByRef pg_water As Double, ByRef Hd As Double, ByRef ho As Double, ByRef d_water As Double, ByRef po As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             ' Scales po plus the hydrostatic part over the height d + Hd + ho. Example: po = 33.2,
             ' pg = 10, d = 10, Hd = 2 and ho = 0.5 give 133.2 * 2.5 / 12.5 = 26.6.
             SainFlou_p1_Alt = (po + pg_water * d_water) * (Hd + ho) / (d_water + Hd + ho)
@@ -95,8 +95,8 @@ Partial Module MOD_WavePressures
         ''' <param name="Method">1 = seaward, 0= leidraad kustwerken</param>
         Function SainFlou_p3(ByRef pg_water As Double, ByRef ho As Double,
          ByRef Hinc As Double, ByRef Method As Integer,
-         ByRef MyXML As MOD_XmlResults.MyXML_Result,
-         ByRef MyI As ProjectInformation, ByRef subscriptHo As String) As Double
+         ByRef MyXML As FormulaFormatting.FractionBuilder,
+         ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef subscriptHo As String) As Double
 
             Select Case Method
                 Case 1 'the same as seaward
@@ -126,8 +126,8 @@ Partial Module MOD_WavePressures
         Function SailFlou_p2bot_seaward(ByRef pg_water As Double, ByRef po As Double,
          ByRef Hinc As Double, ByRef d_water As Double, ByRef Lwave As Double,
          ByRef Method As Integer,
-         ByRef MyXML As MOD_XmlResults.MyXML_Result,
-         ByRef MyI As ProjectInformation, ByRef subscriptHinc As String) As Double
+         ByRef MyXML As FormulaFormatting.FractionBuilder,
+         ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef subscriptHinc As String) As Double
             Select Case Method
                 Case 1
                     SailFlou_p2bot_seaward = 1.27 * pg_water * Hinc / Math.Cosh(2 * Math.PI * d_water / Lwave)
@@ -151,7 +151,7 @@ Partial Module MOD_WavePressures
         ''' <param name="Brad">the radial angle, betaRad</param>
         ''' <returns>Returns the distance from TWL to the line of action of the pressure force.</returns>
         Function Goda_nStar(ByRef Brad As Double,
-                ByRef Lamda1 As Double, ByRef Hd As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+                ByRef Lamda1 As Double, ByRef Hd As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             ' Brad is in radians. Example: beta = 0, lambda1 = 1 and Hd = 2 give 0.75 * 2 * 1 * 2
             ' = 3.0.
             Goda_nStar = 0.75 * (1 + Math.Cos(Brad)) * Lamda1 * Hd
@@ -168,7 +168,7 @@ Partial Module MOD_WavePressures
         ''' <param name="LD">lengte van de golf ter plaatse van de elevation head</param>
         ''' <param name="h_front">the still water level</param>
         ''' <returns>The 'hoogte van de druk zonder golfbreking', 1-alpha 1 = hcult, which is used to check whether the water level has broken at the front, and thus reducing the pressure is allowed.</returns>
-        Function Goda_a1(ByRef h_front As Double, ByRef Ld As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Function Goda_a1(ByRef h_front As Double, ByRef Ld As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim Hoogte As Double = 0.6
             Dim wavP As Double = 0.5
             ' fac1 and fac2 hold the same value, the numerator and the sinh argument 4 pi h_front
@@ -188,7 +188,7 @@ Partial Module MOD_WavePressures
         ''' <param name="d_front">Water depth of the front side of the retaining wall.</param>
         ''' <returns>a2->old v = LD_PV -> opstuwfactor dat rekening houdt met onstaan brekende golven.</returns>
         ''' <remarks>Verkort geschreven als in oude mathcad formulieren</remarks>
-        Function Goda_a2(ByRef hb As Double, ByRef Hd As Double, ByRef d_front As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Function Goda_a2(ByRef hb As Double, ByRef Hd As Double, ByRef d_front As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim p2 As Double
             Dim p3 As Double
             ' v1 = ((hb - d) / (3 hb)) (Hd / d)^2 is negative when d_front exceeds hb. Example: hb
@@ -210,7 +210,7 @@ Partial Module MOD_WavePressures
         ''' <summary>
         ''' Returns the value a3, which is the approximate factor for the bottom pressure determination according to GODA.
         ''' </summary>
-        Function Goda_a3(ByRef h_front As Double, ByRef h_prime As Double, ByRef Ld As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Function Goda_a3(ByRef h_front As Double, ByRef h_prime As Double, ByRef Ld As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             ' Example: h = 10, h' = 8 and Ld = 100 give 1 / cosh(0.628) = 0.831 and alpha3 = 1 -
             ' 0.8 * 0.169 = 0.864.
             Goda_a3 = 1 - h_prime / h_front * (1 - 1 / Math.Cosh(2 * Math.PI * h_front / Ld))
@@ -222,7 +222,7 @@ Partial Module MOD_WavePressures
         ''' Returns the alpha 4 factor according to Goda for bottom pressures in deep water.
         ''' </summary>
         ''' <param name="nStar"> the distance from TWL to the resultant of the wave pressure, namely nStar</param>
-        Function Goda_a4(ByRef nStar As Double, ByRef hc As Double, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Function Goda_a4(ByRef nStar As Double, ByRef hc As Double, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             ' alpha4 is nonzero only when n* exceeds hc, and then it lies between 0 and 1.
             ' Example: n* = 3 and hc = 1.5 give 0.5.
             If nStar > hc Then
@@ -316,7 +316,7 @@ Partial Module MOD_WavePressures
         ''' <summary>
         ''' Returns the wave length in m for dimensions or sec for period
         ''' </summary>
-        Function ReturnWaveLength(ByRef MyType As Integer, ByRef MyI As ProjectInformation, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+        Function ReturnWaveLength(ByRef MyType As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
             Dim Tuse As Double
             Dim Greal As Double = 9.81
             ' UnitSystem 1 converts g from m/s2 to ft/s2, about 32.19, so the length comes out in
@@ -361,7 +361,7 @@ Partial Module MOD_WavePressures
         ''' <param name="AmplifyWavePressures">Whether the wave pressure should be amplified or not.</param>
         ''' <param name="StandardFactor">The factor by which the wave load factor is divided (standard specification method).</param>
         ''' <param name="UseStandardFactor">Whether the wave load factor should be divided by the standard factor.</param>
-        Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As MOD_Footings.Footing, ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef Wres As MOD_PileCapResults.WaveResult, ByVal AmplifyWavePressures As Boolean, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByVal UseStandardFactor As Boolean, ByVal StandardFactor As Double)
+        Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As MOD_Footings.Footing, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As MOD_PileCapResults.WaveResult, ByVal AmplifyWavePressures As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal UseStandardFactor As Boolean, ByVal StandardFactor As Double)
             If EnableQuayModule = False Then Exit Sub   ' skip when disabled
             Dim MySt As Stage = DS.Stages(MyN)
             Dim ang As Double = AngleWaveDEG

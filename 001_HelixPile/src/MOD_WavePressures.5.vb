@@ -10,7 +10,7 @@ Partial Module MOD_WavePressures
         Public Sub GenerateWavePressureBaseValues(ByRef MyN As Integer, ByRef DS As DesignSection,
                                                   ByRef FT As Footing,
                                                   ByRef ELW As Double, ByRef EL_SUR As Double,
-                                               ByRef MyXML As MyXML_Result,
+                                               ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                ByRef SIDE As Integer, ByRef EL_TOP As Double, ByRef EL_MAX As Double,
                                                ByRef ELBOT As Double, ByRef p1_max As Double,
                                                ByRef p2_bot As Double, ByRef p3_lowWave As Double,

@@ -4,7 +4,7 @@ Partial Module MOD_WavePressures
 
 
         Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As Stage, ByRef DS As DesignSection, ByRef MyN As Integer, ByRef FT As Footing, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
-                                        ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double, ByRef EL_3 As Double, ByRef MyXML As MyXML_Result, Method_Seaward As Integer,
+                                        ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double, ByRef EL_3 As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, Method_Seaward As Integer,
                                         ByRef p2_bot_seaward As Double, ByRef PTFT As List(Of Node3D))
             MyXML.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")
 
@@ -96,7 +96,7 @@ Partial Module MOD_WavePressures
         ''' points. The right clamp comes from GetRightXLimit.
         ''' </summary>
         Public Sub SetSainFlouValues(ByRef pg_water As Double, ByRef ST As Stage, ByRef DS As DesignSection, ByRef MyN As Integer, ByRef Wres As WallResults, ByRef Lwave As Double, ByRef ELW As Double, ByRef d_water As Double, ByRef EL_TOP As Double,
-                                        ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double, ByRef EL_3 As Double, ByRef MyXML As MyXML_Result, Method_Seaward As Integer,
+                                        ByRef EL_MAX As Double, ByRef ELBOT As Double, ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double, ByRef EL_3 As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, Method_Seaward As Integer,
                                         ByRef p2_bot_seaward As Double, ByRef P3 As Project3D_Deep)
             MyXML.Add_SimpleText("Calculate wave pressures per Sain Flou methods:")
 
@@ -170,7 +170,7 @@ Partial Module MOD_WavePressures
             End If
         End Sub
 
-        Public Function Return_Hinc(ByRef MyXML As MyXML_Result, ByRef MyI As ProjectInformation) As Double
+        Public Function Return_Hinc(ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             ' Hs = 2 gives Hinc = 4.4 for option 1, 2 for option 3 and 3 for option 4. Unknown
             ' options fall back to Hdesign without logging.
@@ -271,7 +271,7 @@ Partial Module MOD_WavePressures
 
         '---------------------- BEACH FILL SECTION ---------------------------
         Public Function Return_BermHeightAndBaseWidth(ByRef ST As Stage, ByRef MySide As Integer, ByRef Width As Double, ByRef Xtoe As Double, ByRef TopBermWidth As Double,
-                                                      ByRef MyI As ProjectInformation, ByRef MyN As Integer, ByRef xFT As Double) As Double
+                                                      ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyN As Integer, ByRef xFT As Double) As Double
             ' This is reset so the fixed-base and flat paths report no top width.
             TopBermWidth = 0
             Dim UseFixedBase As Boolean
@@ -330,7 +330,7 @@ Partial Module MOD_WavePressures
         ''' Finds the beach toe on the MySide side of xFT and returns its X. The toe elevation comes
         ''' back through yTOE.
         ''' </summary>
-        Public Function ReturnToeLocationX(ByRef ST As Stage, ByRef MySide As Integer, ByRef yTOE As Double, ByRef MyI As ProjectInformation, ByRef xFT As Double) As Double
+        Public Function ReturnToeLocationX(ByRef ST As Stage, ByRef MySide As Integer, ByRef yTOE As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef xFT As Double) As Double
             Dim Xtoe As Double
             Dim SlopiDelta As Double
             Dim BermSlope As Double

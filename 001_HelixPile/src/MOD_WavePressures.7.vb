@@ -16,8 +16,8 @@ Partial Module MOD_WavePressures
         ''' design wave factor.
         ''' </summary>
         Public Sub CalculateWavePressuresSideWalls(ByRef MyN As Integer, ByRef DS As DesignSection,
-                                                   ByRef MyXML As MyXML_Result, ByRef Wres As WallResults, ByRef P3 As Project3D_Deep,
-                                                   AmplifyWavePressures As Boolean, ByRef tempUserCode As General_SoilCode, UseStandardFactor As Boolean, StandardFactor As Double)
+                                                   ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As WallResults, ByRef P3 As Project3D_Deep,
+                                                   AmplifyWavePressures As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, UseStandardFactor As Boolean, StandardFactor As Double)
 
             If Not EnableQuayModule Then Exit Sub
 

@@ -381,7 +381,7 @@ Partial Module MODsoils
         ''' converts them for the project's unit system. Fields not assigned here, such as Su, Eu,
         ''' RockQu and the STD_, LIM and VAR_ values, keep whatever they held.
         ''' </summary>
-        Public Sub SetDefaultReliefSoil(ByRef MyI As ProjectInformation)
+        Public Sub SetDefaultReliefSoil(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             SoilType = 3 ' medium clay
             Name = "RF" 'defined by tradition (relief)
             Description = "Relief prism soil"
@@ -507,7 +507,7 @@ Partial Module MODsoils
         ''' Same layout and order rules as the relief soil, with denser values. Fields not assigned
         ''' here keep whatever they held.
         ''' </summary>
-        Public Sub SetDefaultDenseBaseSoil(ByRef MyI As ProjectInformation)
+        Public Sub SetDefaultDenseBaseSoil(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             SoilType = 3 ' medium clay
             Name = "GR"
             Description = "Dense Base Soil"
@@ -608,7 +608,7 @@ Partial Module MODsoils
         ''' Same layout and order rules as the relief soil, with granular backfill values. Fields
         ''' not assigned here keep whatever they held.
         ''' </summary>
-        Public Sub SetDefaultMSEbackFillSoil(ByRef MyI As ProjectInformation)
+        Public Sub SetDefaultMSEbackFillSoil(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             'sets default MSE backfill soil for MSE walls
             SoilType = 0 ' Granular backfill soil
             Name = "BF" 'defined by tradition (relief)

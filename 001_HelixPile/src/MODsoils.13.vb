@@ -691,7 +691,7 @@ Partial Module MODsoils
                     Return "Unknown Rock Type"
             End Select
         End Function
-        Public Shared Function EstimateRockParameters(rockType As Integer, strength As Integer, ByRef MyI As ProjectInformation, Optional PreferredRockStrengthModel As Integer = 0) As Soil
+        Public Shared Function EstimateRockParameters(rockType As Integer, strength As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional PreferredRockStrengthModel As Integer = 0) As Soil
             ' RockExactType keeps the raw rockType, including values that have no case below.
             Dim TheRock As New Soil With {.RockExactType = rockType}
             ' GetRockTypeName names only -1 to 34, so types 35 and 36 get "Unknown Rock Type" even

@@ -9,7 +9,7 @@ Partial Module MODsoils
         ''' <param name="MyI"></param>
         ''' <param name="MyKnownSoilType"></param>
         ''' <remarks></remarks>
-        Public Sub SetParametersFromKnownSoil(ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyKnownSoilType As Integer)
+        Public Sub SetParametersFromKnownSoil(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyKnownSoilType As Integer)
             ' Fills this soil from a fixed set of values for the given type, then sets its
             ' drainage behaviour. Each case writes its numbers in one unit system, system 2 for
             ' cases 3 and 8 and system 1 for the rest, and scales them with TempU. A type that

@@ -30,7 +30,7 @@ Partial Module MODsoils
         ''' Loads fixed parameters for a soft organic clay in unit system 1, then converts them if
         ''' the project uses another system.
         ''' </summary>
-        Public Sub SetSoilToOrganicClay(ByRef MyI As MODprojectInfo.ProjectInformation)
+        Public Sub SetSoilToOrganicClay(ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             'These are improved parameters for soft peat.
             Me.SoilType = 1 ' clay
             Name = "O1"
@@ -191,7 +191,7 @@ Partial Module MODsoils
         ''' Builds a readable label from SoilType, then appends the known-soil text and " organics"
         ''' where they apply. An unlisted SoilType starts from an empty label.
         ''' </summary>
-        Public Function GeneralDescription(ByRef MyI As MODprojectInfo.ProjectInformation) As String
+        Public Function GeneralDescription(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String
             Dim Label As String = ""
             Select Case SoilType
                 Case 0
@@ -265,7 +265,7 @@ Partial Module MODsoils
         ''' Cut-offs are in unit system 1 and are rebuilt on every call, so the scaling below never
         ''' accumulates.
         ''' </summary>
-        Public Function ReturnClayDesciptionFromSu(ByRef MyI As MODprojectInfo.ProjectInformation) As String
+        Public Function ReturnClayDesciptionFromSu(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String
             Dim SuCut(4) As Double
             SuCut(0) = 350.0
             SuCut(1) = 500.0
@@ -303,7 +303,7 @@ Partial Module MODsoils
         ''' cohesive. From 200 up, 400 and above included, the result is very cohesive, because the
         ''' fall-through returns the same last entry.
         ''' </summary>
-        Public Function ReturnSandCohesionDesciption(ByRef MyI As MODprojectInfo.ProjectInformation) As String
+        Public Function ReturnSandCohesionDesciption(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String
             Dim SuCut(3) As Double
             SuCut(0) = 15.0
             SuCut(1) = 100.0
@@ -1157,7 +1157,7 @@ Partial Module MODsoils
         Public State As String
         Public Zip As String
         Public MyDate As String
-        Public Coordinate As MODgraphs.Dpoint
+        Public Coordinate As GraphDrawing2.DataPoint
         Public SampleDepth As Double
         Public UnitSystem As Integer
         Public MySoil As New MODsoils.Soil

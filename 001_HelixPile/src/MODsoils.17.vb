@@ -156,7 +156,7 @@ Partial Module MODsoils
         ''' Column 0 holds the headers and column k holds layer k - 1. The row index picks the
         ''' field, and row 5 (Su) exists only when SOIL_TYPE = 1.
         ''' </summary>
-        Public Shared Function GenerateAnisotropyTable(ByRef L As List(Of StrengthAnisotropyLayer), ByRef SOIL_TYPE As Integer, ByRef MyI As ProjectInformation) As String(,)
+        Public Shared Function GenerateAnisotropyTable(ByRef L As List(Of StrengthAnisotropyLayer), ByRef SOIL_TYPE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
             Dim jMax As Integer = 4
             If SOIL_TYPE = 1 Then
                 jMax = 5

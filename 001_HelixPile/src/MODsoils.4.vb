@@ -6,7 +6,7 @@ Partial Module MODsoils
 
 #End Region
 
-    Public Function Coulomb_Ka(ByVal FR As Double, ByVal Bwall As Double, ByVal aSUR As Double, ByVal DFR As Double, ByVal IsRad As Boolean, ByVal ToHorizontalB As Boolean, ByRef MyXML As MOD_XmlResults.MyXML_Result) As Double
+    Public Function Coulomb_Ka(ByVal FR As Double, ByVal Bwall As Double, ByVal aSUR As Double, ByVal DFR As Double, ByVal IsRad As Boolean, ByVal ToHorizontalB As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
         'ref GeoStudio for solution
         If IsRad = False Then
             FR = FR * (Math.PI / 180)

@@ -124,7 +124,7 @@ Partial Module MODsoils
 
         Soil_EST_Su_Nspt = MyVal
     End Function
-    Function Soil_EST_Su_Nspt_KSF(ByRef N As Double, ByRef MyU As Double, ByRef MyXL As MyXML_Result) As Double
+    Function Soil_EST_Su_Nspt_KSF(ByRef N As Double, ByRef MyU As Double, ByRef MyXL As FormulaFormatting.FractionBuilder) As Double
         ' EST Sherman F(C) : F  : Nspt 
         ' in ps
         ' in ps
@@ -337,7 +337,7 @@ Partial Module MODsoils
         End Try
         Soil_EST_N60_LiaoWhitman = MyVal
     End Function
-    Function Soil_EST_N60_LiaoWhitman(ByRef Nspt As Double, ByRef sve As Double, ByRef nEFF As Double, ByRef MyU As Integer, ByRef PA As Double, ByRef MyXL As MyXML_Result) As Double
+    Function Soil_EST_N60_LiaoWhitman(ByRef Nspt As Double, ByRef sve As Double, ByRef nEFF As Double, ByRef MyU As Integer, ByRef PA As Double, ByRef MyXL As FormulaFormatting.FractionBuilder) As Double
         ' EST N60 Liao & Whitman for efficiency 60% to 72%
         ' in ps
         ' in ps

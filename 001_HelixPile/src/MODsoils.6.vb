@@ -27,7 +27,7 @@ Partial Module MODsoils
     End Function
 
 
-    Function EstimateFrictionFromSPT(ByRef N60 As Double, ByRef SVE1 As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef IsRad As Boolean) As Double
+    Function EstimateFrictionFromSPT(ByRef N60 As Double, ByRef SVE1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef IsRad As Boolean) As Double
 
         On Error Resume Next
 
@@ -52,7 +52,7 @@ Partial Module MODsoils
         Return fr
     End Function
 
-    Function EstimateFrictionFromSPT(ByRef N60 As Double, ByRef SVE1 As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef IsRad As Boolean, ByRef MyXL As MOD_XmlResults.MyXML_Result) As Double
+    Function EstimateFrictionFromSPT(ByRef N60 As Double, ByRef SVE1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef IsRad As Boolean, ByRef MyXL As FormulaFormatting.FractionBuilder) As Double
 
         On Error Resume Next
 
@@ -77,7 +77,7 @@ Partial Module MODsoils
         End If
         Return fr
     End Function
-    Function EstimateFrictionFromSPT_Ftc(ByRef N As Double, ByRef SVE1 As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef IsRad As Boolean) As Double
+    Function EstimateFrictionFromSPT_Ftc(ByRef N As Double, ByRef SVE1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef IsRad As Boolean) As Double
         Dim Patm As Double = 100
         If MyI.UnitSystem <> 2 Then
             ' Patm is 100 in unit system 2 and is rescaled so that SVE1 / Patm has no units in any
@@ -94,7 +94,7 @@ Partial Module MODsoils
         Return ft
     End Function
 
-    Function EstimateFrictionFromSPT_Ftc(ByRef N As Double, ByRef SVE1 As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef IsRad As Boolean, ByRef MyXL As MOD_XmlResults.MyXML_Result) As Double
+    Function EstimateFrictionFromSPT_Ftc(ByRef N As Double, ByRef SVE1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef IsRad As Boolean, ByRef MyXL As FormulaFormatting.FractionBuilder) As Double
         Dim Patm As Double = 100
         If MyI.UnitSystem <> 2 Then
             Patm *= ModMain.UnitConvert(1).S / ModMain.UnitConvert(MyI.UnitSystem - 1).S
@@ -118,7 +118,7 @@ Partial Module MODsoils
         If IsRAD Then fr *= Math.PI / 180
         Return fr
     End Function
-    Function EstimateFrictionFromSPT_KullhawyChen_2007(ByRef N60 As Double, ByRef IsRAD As Boolean, ByRef MyXL As MOD_XmlResults.MyXML_Result) As Double
+    Function EstimateFrictionFromSPT_KullhawyChen_2007(ByRef N60 As Double, ByRef IsRAD As Boolean, ByRef MyXL As FormulaFormatting.FractionBuilder) As Double
         Dim fr As Double = 27.5 + 9.2 * System.Math.Log10(N60)
 
         MyXL.Add_ThreeParameterMerge(Mod_Math.GREEK_PHI, "", "27.5", "", "", "+", "", "9.2 log(", "", "", "", "N", "60", "", ")", Math.Round(fr, 3), " deg, Kullhaway-Chen 2007")
@@ -170,13 +170,13 @@ Partial Module MODsoils
         Return y2
     End Function
 
-    Function Estimate_KoOCR_FrictionalSoils_Mayne_SPT(ByRef N160 As Double, ByRef FR As Double, ByRef SL As Soil, ByRef SVeff1 As Double, ByRef IsRAD As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+    Function Estimate_KoOCR_FrictionalSoils_Mayne_SPT(ByRef N160 As Double, ByRef FR As Double, ByRef SL As Soil, ByRef SVeff1 As Double, ByRef IsRAD As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim OCR As Double = Estimate_OCR_FrictionalSoils_Mayne_SPT(N160, SL, SVeff1, MyI)
         Dim Ko As Double = Ko_MayneKullhawy_1982_Sands(OCR, FR, IsRAD)
         Return Ko
     End Function
 
-    Function Estimate_OCR_FrictionalSoils_Mayne_SPT(ByRef N160 As Double, ByRef SL As Soil, ByRef SVeff1 As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+    Function Estimate_OCR_FrictionalSoils_Mayne_SPT(ByRef N160 As Double, ByRef SL As Soil, ByRef SVeff1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim OCR As Double = 1
         Dim sigmaP As Double = Estimate_SigmaPast_FromSPT(N160, SL)
         ' A zero or negative SVeff1 leaves OCR at 1. Otherwise OCR is never below 1.
@@ -227,7 +227,7 @@ Partial Module MODsoils
         Return 0.15 * Patm * N160
     End Function
 
-    Function SPT_N1_60(ByRef SL As Soil, ByRef N60 As Integer, ByRef SVeff1 As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+    Function SPT_N1_60(ByRef SL As Soil, ByRef N60 As Integer, ByRef SVeff1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim Pa As Double = 2.1162 '1 atm = 2.1162 ksf = 101 kPa
         Dim Eta As Double = 0.5
         ' Eta 1 gives a square-root correction for type 1. Other types get a fourth root.
@@ -245,7 +245,7 @@ Partial Module MODsoils
         SVE100 = Math.Max(SVE100, SVeff1)
         Return N60 * (Math.Sqrt(Pa / SVE100)) ^ Eta
     End Function
-    Function SPT_N1_60(ByRef SOILTYP As Integer, ByRef N60 As Integer, ByRef SVeff1 As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+    Function SPT_N1_60(ByRef SOILTYP As Integer, ByRef N60 As Integer, ByRef SVeff1 As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim Pa As Double = 2.1162 '1 atm = 2.1162 ksf = 101 kPa
         Dim Eta As Double = 0.5
         If SOILTYP = 1 Then
@@ -325,7 +325,7 @@ Partial Module MODsoils
         End If
     End Sub
 
-    Sub ResetSoils(ByRef MyI As MODprojectInfo.ProjectInformation, ByRef Soils As List(Of Soil))
+    Sub ResetSoils(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Soils As List(Of Soil))
         ' Nsoils is the highest index filled below, 7.
         Nsoils = 7
         ' This counter is reset before SetNextDBIDNegative so that the default soils' IDs restart.

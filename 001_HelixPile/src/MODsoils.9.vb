@@ -135,7 +135,7 @@ Partial Module MODsoils
     End Function
 
     Public Function Estimate_IGM_FrictionAngle_FHWA_1999(ByRef N60 As Double, ByRef svi As Double,
-                                                      ByRef MyI As ProjectInformation, IsDEg As Boolean) As Double
+                                                      ByRef MyI As ProjectInfoHelper.ProjectInfo2, IsDEg As Boolean) As Double
 
         ' ATMo is used as given for unit system 1 and rescaled for any higher system, so svi must
         ' be in the project's stress units for svi / ATMo to be dimensionless.
@@ -160,7 +160,7 @@ Partial Module MODsoils
     ''' phiRAD must already be in radians; it is passed straight to Math.Sin.
     ''' </summary>
     Public Function Estimate_IGM_Koi_FHWA_1999(ByRef N60 As Double, ByRef svi As Double, ByVal phiRAD As Double,
-                                                      ByRef MyI As ProjectInformation, IsDEg As Boolean) As Double
+                                                      ByRef MyI As ProjectInfoHelper.ProjectInfo2, IsDEg As Boolean) As Double
 
         ' Same unit rule as in Estimate_IGM_FrictionAngle_FHWA_1999: svi must be in the project's
         ' stress units.

@@ -89,7 +89,7 @@ Partial Module MODsoils
     ''' Replaces the whole list with eight default layers at indices 0 to 7, then converts them into
     ''' the project's unit system.
     ''' </summary>
-    Public Sub ResetMySoils(ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MySoils As List(Of Soil))
+    Public Sub ResetMySoils(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of Soil))
         ' Nsoils is set to the highest index (7), while the list holds eight entries.
         Nsoils = 7
         ' Clear comes first so that repeated resets always leave exactly eight entries, whatever

@@ -129,7 +129,7 @@ Module MODwater
     ''' Restores the section's water defaults. Setting the structure to Nothing clears every field,
     ''' including the detection paths and both options, before g and the flags are set.
     ''' </summary>
-    Sub ResetWater(ByRef MyW As GroundWater, ByRef DS As DesignSection, ByRef MyI As ProjectInformation)
+    Sub ResetWater(ByRef MyW As GroundWater, ByRef DS As DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
         Dim N As Integer = DS.Nstages, S As Integer
         MyW = Nothing
         MyW.X = 0 : MyW.Y = 0
@@ -239,7 +239,7 @@ Module MODwater
     ''' UseCustomXLIMs is set, the line spans XcL1 to XcR1 instead.
     ''' </summary>
     Sub DrawGroundWaterTable(ByRef g As Graphics, ByVal MyWT As GroundWaterStageData, ByVal MyST As Stage,
-                             ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation,
+                             ByVal MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2,
                              ByRef UseCustomXLIMs As Boolean, ByRef XcL1 As Double, ByRef XcR1 As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFontC As Font)
 
         Dim x1 As Integer, x2 As Integer, y1 As Integer, y2 As Integer
@@ -388,7 +388,7 @@ Module MODwater
     ''' or blue when the head is defined. Inactive nodes are grey with a green label showing
     ''' OnWallIndex, unless SVT or SVE is selected.
     ''' </summary>
-    Sub DrawGroundWaterGrid(ByRef g As Graphics, ByRef Pw(,) As GroundWaterPoint, ByRef MyG As GraphSetting, ByVal MyI As ProjectInformation, ByVal Xo As Integer, ByVal Yo As Integer)
+    Sub DrawGroundWaterGrid(ByRef g As Graphics, ByRef Pw(,) As GroundWaterPoint, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal Xo As Integer, ByVal Yo As Integer)
         Dim i As Integer, j As Integer, k As Integer
         Dim x1 As Integer, x2 As Integer, y1 As Integer, y2 As Integer
         Dim MyPen As New Pen(Color.OrangeRed)
@@ -489,8 +489,8 @@ Module MODwater
     ''' Cross at the node, with MyVal rounded to RoundDig digits in yellow just below and right of
     ''' it.
     ''' </summary>
-    Sub DrawGroundWaterGrid_Point(ByRef g As Graphics, ByRef Pw As GroundWaterPoint, ByRef MyG As GraphSetting,
-                                  ByVal MyI As ProjectInformation, ByVal Xo As Integer, ByVal Yo As Integer, ByVal MyVal As Double, ByVal RoundDig As Integer)
+    Sub DrawGroundWaterGrid_Point(ByRef g As Graphics, ByRef Pw As GroundWaterPoint, ByRef MyG As GraphDrawing2.GraphSettings,
+                                  ByVal MyI As ProjectInfoHelper.ProjectInfo2, ByVal Xo As Integer, ByVal Yo As Integer, ByVal MyVal As Double, ByVal RoundDig As Integer)
 
         Dim x1 As Integer, y1 As Integer
         Dim MyPen As New Pen(Color.OrangeRed)
@@ -531,7 +531,7 @@ Module MODwater
     ''' points where it crosses IV1 or IV2, so the collected points follow the boundary and can be
     ''' filled as one polygon.
     ''' </summary>
-    Sub Draw_GridShade(ByRef g As Graphics, ByRef IV1 As Double, ByRef IV2 As Double, ByRef xp() As Double, ByRef yp() As Double, ByRef Val() As Double, ByVal Xo As Integer, ByVal yo As Integer, ByRef MyG As GraphSetting, ByRef MyColor As Color)
+    Sub Draw_GridShade(ByRef g As Graphics, ByRef IV1 As Double, ByRef IV2 As Double, ByRef xp() As Double, ByRef yp() As Double, ByRef Val() As Double, ByVal Xo As Integer, ByVal yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyColor As Color)
         Dim i As Integer, j As Integer, Nmax As Integer = xp.GetUpperBound(0), V1 As Double, v2 As Double
         ' Two buffer slots per edge. Nmax+1 vertices give Nmax+1 edges, counting the closing edge
         ' from the last vertex back to the first, so at most 2*Nmax+2 points.
@@ -977,7 +977,7 @@ Module MODwater
     ''' line then replaces it when the stage is in user mode and that line has at least two points.
     ''' If the pore-pressure lookup throws, the hydrostatic value is used.
     ''' </summary>
-    Function Water_U(ByVal MyN As Integer, ByVal GWT As GroundWaterStageData, ByVal X As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInformation, ByRef DS As DesignSection) As Double
+    Function Water_U(ByVal MyN As Integer, ByVal GWT As GroundWaterStageData, ByVal X As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection) As Double
         Dim ConvF As Double, U As Double
         Try
             If GWT.UsePorePressureLines Then
@@ -1020,7 +1020,7 @@ Module MODwater
     ''' Water_UatXYZ. The length is split into N2 = L / DX + 1 pieces, rounded. Example: L 2 and DX
     ''' 0.1 give N2 21 and a step of about 0.095. A zero-length segment or any exception returns 0.
     ''' </summary>
-    Function Water_LineF(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As Stage, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInformation, ByRef DS1 As DesignSection) As Double
+    Function Water_LineF(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As Stage, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As DesignSection) As Double
         Dim L As Double
         Dim X As Double
 
@@ -1086,7 +1086,7 @@ Module MODwater
     ''' Vertical line at X1 from Y1 to Y2, using stage MyN's water data and the project unit system
     ''' in DS.
     ''' </summary>
-    Function Water_LineF(ByVal MyN As Integer, ByVal X1 As Double, ByVal Y1 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef DS As DesignSection, ByRef MyI As ProjectInformation) As Double
+    Function Water_LineF(ByVal MyN As Integer, ByVal X1 As Double, ByVal Y1 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef DS As DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Return Water_LineF(MyN, DS.Stages(MyN).Water, DS.Stages(MyN), X1, Y1, X1, Y2, DX, DS.ProjectInfo.UnitSystem, DS.ProjectInfo, DS)
     End Function
 
@@ -1094,7 +1094,7 @@ Module MODwater
     ''' Same precedence as Water_U, with Y as the elevation of the point; Z does not enter the
     ''' result. The user-mode test here uses GWT.Mode and MyST.
     ''' </summary>
-    Function Water_UatXYZ(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As Stage, ByRef MySTF As Stage, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInformation, ByRef DS As DesignSection) As Double
+    Function Water_UatXYZ(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As Stage, ByRef MySTF As Stage, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection) As Double
         Dim ConvF As Double, U As Double
         Try
             If GWT.UsePorePressureLines Then
@@ -1132,7 +1132,7 @@ Module MODwater
     ''' Parameter order is X, Z, Y. Z is the elevation used throughout and Y does not enter the
     ''' result. The unit factor follows DS.ProjectInfo.UnitSystem.
     ''' </summary>
-    Function Water_UatXYZ(ByVal MyN As Integer, ByRef DS As DesignSection, ByVal X As Double, ByVal Z As Double, ByVal Y As Double, ByRef MyI As ProjectInformation) As Double
+    Function Water_UatXYZ(ByVal MyN As Integer, ByRef DS As DesignSection, ByVal X As Double, ByVal Z As Double, ByVal Y As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim U As Double
         Try
             If DS.Stages(MyN).Water.UsePorePressureLines Then
@@ -1254,7 +1254,7 @@ Module MODwater
     ''' As Water_LineF, and also sets F_Elev from the pressures at the two ends only, so the
     ''' elevation treats the distribution between them as linear.
     ''' </summary>
-    Function Water_LineF_and_F_Elevation(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As Stage, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInformation, ByRef DS1 As DesignSection, ByRef F_Elev As Double) As Double
+    Function Water_LineF_and_F_Elevation(ByVal MyN As Integer, ByRef GWT As GroundWaterStageData, ByRef MyST As Stage, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS1 As DesignSection, ByRef F_Elev As Double) As Double
         Dim L As Double
         Dim X As Double
 
@@ -1326,7 +1326,7 @@ Module MODwater
         Water_LineF_and_F_Elevation = DList
     End Function
 
-    Function Water_LineF_and_F_Elevation(ByVal MyN As Integer, ByVal X1 As Double, ByVal Y1 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef DS As DesignSection, ByRef MyI As ProjectInformation, ByRef F_Elev As Double) As Double
+    Function Water_LineF_and_F_Elevation(ByVal MyN As Integer, ByVal X1 As Double, ByVal Y1 As Double, ByVal Y2 As Double, ByVal DX As Double, ByRef DS As DesignSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F_Elev As Double) As Double
         Return Water_LineF_and_F_Elevation(MyN, DS.Stages(MyN).Water, DS.Stages(MyN), X1, Y1, X1, Y2, DX, DS.ProjectInfo.UnitSystem, DS.ProjectInfo, DS, F_Elev)
     End Function
 

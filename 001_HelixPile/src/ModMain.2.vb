@@ -66,7 +66,7 @@ Partial Module ModMain
     End Sub
 
 
-    Public Sub Copy_Surface(ByRef S1() As Dpoint, ByRef S2() As Dpoint)
+    Public Sub Copy_Surface(ByRef S1() As GraphDrawing2.DataPoint, ByRef S2() As GraphDrawing2.DataPoint)
         Dim i, N As Integer
         N = S1.GetUpperBound(0)
         ' An empty source returns early, so S2 keeps its old points instead of being emptied.

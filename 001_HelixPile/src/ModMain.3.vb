@@ -584,7 +584,7 @@ Partial Module ModMain
 
 
     End Sub
-    Public Sub ModifyUnits_ProjectInfo(ByRef MyI As ProjectInformation, ByVal U As UnitConversion, ByVal DoRound As Boolean)
+    Public Sub ModifyUnits_ProjectInfo(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal U As UnitConversion, ByVal DoRound As Boolean)
         MyI.Left *= U.L
         MyI.Right *= U.L
         MyI.Top *= U.L

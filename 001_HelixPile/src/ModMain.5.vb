@@ -31,7 +31,7 @@ Partial Module ModMain
     ''' reduction factors applied. At points above the ground surface the strength fields stay at
     ''' the zeros set below. FR, FRcv and FRpeak are in degrees unless UseRadians is set.
     ''' </summary>
-    Public Function SoilAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As Stage, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As General_SoilCode, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef SuTags As List(Of String)) As Soil
+    Public Function SoilAt_XYZ_BASE(MyN As Integer, X As Double, Z As Double, ByRef MyST As Stage, ByRef MyB As Boring, ByRef MySoils As List(Of Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef SuTags As List(Of String)) As Soil
         Dim TopSubLayer As Integer
         Dim L As Integer
         Dim MySoil As New Soil
@@ -168,7 +168,7 @@ Partial Module ModMain
     ''' Same strength rules as SoilAt_XYZ_BASE, but for a soil passed in rather than one found by
     ''' location. Su profiles are not applied here.
     ''' </summary>
-    Public Function SoilAt_Stage(ByRef MyST As Stage, ByRef MyB As Boring, ByRef tempUserCode As General_SoilCode, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef MySoil As Soil) As Soil
+    Public Function SoilAt_Stage(ByRef MyST As Stage, ByRef MyB As Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseRadians As Boolean, ByRef UseSlopeSearchCode As Boolean, ByRef MySoil As Soil) As Soil
         Dim MySoil_OUT As New Soil
         MySoil_OUT.c = 0
         MySoil_OUT.FR = 0
@@ -853,7 +853,7 @@ Partial Module ModMain
     ''' Gives a scale so that the largest horizontal load spans 5% of the graph width and the
     ''' largest vertical load 10% of its height. The smaller scale is returned so both fit.
     ''' </summary>
-    Function DetermineLoadDrawingScale(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef MyG As GraphSetting, ByRef IncludeLineLoadsB As Boolean, ByRef IncludeStripLoadsB As Boolean) As Double
+    Function DetermineLoadDrawingScale(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef MyG As GraphDrawing2.GraphSettings, ByRef IncludeLineLoadsB As Boolean, ByRef IncludeStripLoadsB As Boolean) As Double
         'get maximum load
         Dim Pmax As Double = 0, Pmin As Double = 0, Qmax As Double = 0, Qmin As Double = 0
         Dim i As Integer

@@ -90,7 +90,7 @@ Partial Module ModMain
         End If
     End Function
 
-    Public Function DeterminePlateLoadDrawingScale(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef MyG As GraphSetting) As Double
+    Public Function DeterminePlateLoadDrawingScale(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef MyG As GraphDrawing2.GraphSettings) As Double
         Dim i As Integer
         Dim MyL As Integer
         Dim GraphLinescale As Single = 1
@@ -140,7 +140,7 @@ Partial Module ModMain
         End Try
     End Function
 #End Region
-    Public Sub Recheck_Stages(ByRef S() As Stage, ByRef MyI As ProjectInformation, ByRef DS As DesignSection)
+    Public Sub Recheck_Stages(ByRef S() As Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection)
         Dim i As Integer
         ' Stage surfaces are trimmed first because the later load checks take their X bounds from
         ' stage 0's surface.
@@ -179,7 +179,7 @@ Partial Module ModMain
         Catch ex As Exception
         End Try
     End Sub
-    Public Sub Recheck_StageCoord(ByRef S() As Stage, MyI As ProjectInformation, ByRef DS As DesignSection)
+    Public Sub Recheck_StageCoord(ByRef S() As Stage, MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection)
         Dim k As Integer, j As Integer, MyU As Integer, i As Integer
         Dim leftlimit As Double = MyI.Left
 
@@ -213,7 +213,7 @@ Partial Module ModMain
             Next
         Next
     End Sub
-    Public Sub Recheck_StageCoord_OneWall(ByRef S() As Stage, MyI As ProjectInformation)
+    Public Sub Recheck_StageCoord_OneWall(ByRef S() As Stage, MyI As ProjectInfoHelper.ProjectInfo2)
         Dim k As Integer, j As Integer, MyU As Integer, i As Integer
         ' The limit comes from stage 0's first point, so that point itself is never changed.
         Dim leftlimit As Double = S(0).SurfaceL(0).X
@@ -241,7 +241,7 @@ Partial Module ModMain
             Next
         Next
     End Sub
-    Public Sub Recheck_SurchargeXY(ByRef S As List(Of Surcharge), ByRef MyI As ProjectInformation, ByRef ST As Stage, ByRef DS As DesignSection)
+    Public Sub Recheck_SurchargeXY(ByRef S As List(Of Surcharge), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ST As Stage, ByRef DS As DesignSection)
         Dim i As Integer
         ' The bounds come from the first and last surface points, so X is taken to be in ascending
         ' order.
@@ -274,7 +274,7 @@ Partial Module ModMain
             If S(i).X2 > xMaxS Then S(i).X2 = xMaxS
         Next
     End Sub
-    Public Sub Recheck_LineLoadXY(ByRef L As List(Of LineLoad), ByRef MyI As ProjectInformation, ByRef ST As Stage, ByRef DS As DesignSection)
+    Public Sub Recheck_LineLoadXY(ByRef L As List(Of LineLoad), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ST As Stage, ByRef DS As DesignSection)
         Dim i As Integer
         Dim MyU As Integer = ST.SurfaceL.GetUpperBound(0)
 

@@ -177,7 +177,7 @@ Partial Module ModMain
     ''' <summary>
     ''' Draws only in general demo mode. The text is centred on the middle of the MyI box.
     ''' </summary>
-    Public Sub DrawGeneralDemoModeNote(ByRef g As Graphics, ByRef MyG As MODgraphs.GraphSetting, Xo As Double, Yo As Double, ByRef MyI As MODprojectInfo.ProjectInformation)
+    Public Sub DrawGeneralDemoModeNote(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, Xo As Double, Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
         If MOD_ecense.GeneralDemoMode = False Then Exit Sub
         Dim TxtC As Color = Color.LightSlateGray
         ' An alpha of 35 out of 255 keeps the watermark faint over the drawing.
@@ -272,7 +272,7 @@ Partial Module ModMain
     Public Class CustomPressureEnvelope
 
 
-        Public Name As String = "", PT As New List(Of MODgraphs.Dpoint)
+        Public Name As String = "", PT As New List(Of GraphDrawing2.DataPoint)
         Private WallIndex As Integer
         Public Function Y(i As Integer) As Double
             Return PT(i).Y

@@ -78,7 +78,7 @@ Partial Module ModMain
 
     Public debugLateralAnalysis As Boolean = False
 
-    Public DrawResultsSettings() As DataSeriesSettings
+    Public DrawResultsSettings() As GraphDrawing2.SeriesStyle
 
     Public EnableSoilSpringParameters As Boolean = True
     Public Auto_SoilKP As Boolean = True
@@ -347,7 +347,7 @@ Partial Module ModMain
     ''' Resets a chart to auto scale over the project extents, with axis titles in the project
     ''' length unit.
     ''' </summary>
-    Public Sub SetDefaultGlobal(ByRef MyG As GraphSetting, MyI As ProjectInformation)
+    Public Sub SetDefaultGlobal(ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2)
         MyG.Xmin = MyI.Left
         MyG.Xmax = MyI.Right
         MyG.UseAutoScale = True

@@ -7,8 +7,8 @@ Imports HelixPile.Mod_WallResults
 Partial Module MOD_Seismic
 Partial Public Class SeismicWallResultCalculator
 
-    Public Shared Sub CALC_EQ_Hydrodynamic(ByRef MyN As Integer, ByRef kFlag As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As Stage, ByRef GWT As GroundWater, ByRef MyI As MODprojectInfo.ProjectInformation, ByVal MyB As Boring, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef EQIw() As Double, ByRef EQJw() As Double, ByRef ModelFromWaterPressureB As Boolean, ByRef tempECHO As String, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef OptRecordXML As Boolean,
-                                                    ByRef MyXML As MyXML_Result,
+    Public Shared Sub CALC_EQ_Hydrodynamic(ByRef MyN As Integer, ByRef kFlag As Integer, ByRef DR_SIDE As Integer, ByRef MyW As WallResults, ByRef ST As Stage, ByRef GWT As GroundWater, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal MyB As Boring, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef EQIw() As Double, ByRef EQJw() As Double, ByRef ModelFromWaterPressureB As Boolean, ByRef tempECHO As String, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef OptRecordXML As Boolean,
+                                                    ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                     ByRef P3 As Project3D_Deep)
         Dim i As Integer, Wtype As Double, rMINW As Double, AbsGW As Double, WresultsNDIR As Integer, Z As Double, ELw As Double
         Dim LeftActiveL As Double, RightActiveL As Double, preZWL As Double, preZWR As Double
@@ -326,8 +326,8 @@ Continuation2:
     Public Shared Function DynamicWaterPressure(ByRef gw As Double, ByRef kH As Double, ByRef Hw As Double, _
                                                 ByRef ELwater As Double, ByRef Zcur As Double, _
                                                 ByRef UseWaterPressureB As Boolean, ByRef u As Double,
-                                                ByRef MyXML As MyXML_Result,
-                                                ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+                                                ByRef MyXML As FormulaFormatting.FractionBuilder,
+                                                ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim ww As Double, WhydrodynamicPressures As Double
         Try
             ww = Math.Max(0.0, (ELwater - Zcur))
@@ -348,7 +348,7 @@ Continuation2:
     ''' True when Kx is at or above the same EC8 limit used in CALC_EQ_Hydrodynamic. Keep the two
     ''' limits in step.
     ''' </summary>
-    Public Shared Function SoilIsDynamicallyPerviousEC8(ByRef Kx As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Boolean
+    Public Shared Function SoilIsDynamicallyPerviousEC8(ByRef Kx As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Boolean
         Dim limK As Double 
         limK = 5.0E-04
         'convert to x/s
@@ -581,10 +581,10 @@ Continuation2:
     Public Shared Function Return_KaEQ(ByVal FR As Double, ByRef FRisRAD As Boolean, _
     ByRef KxPerm As Double, ByRef GT As Double, ByRef GD As Double, ByRef GW As Double, _
     ByVal UseWallFrictionB As Boolean, ByRef ax As Double, ByRef ay As Double, _
-    ByRef MyI As MODprojectInfo.ProjectInformation, ByRef IsSubmerged As Boolean, _
+    ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef IsSubmerged As Boolean, _
     ByRef MyPermeabilityCheck As Integer, ByVal BetaWall As Double, ByRef AlphaSurface As Double, _
     ByRef EQisVALID As Boolean, ByRef echo As String, ByRef tempSpace As String, ByRef OptRecordXML As Boolean,
-    ByRef MyXML As MyXML_Result, ByRef Winst As WallInstance, ByRef ST As Stage) As Double
+    ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Winst As WallInstance, ByRef ST As Stage) As Double
         Dim UsePerviousB As Boolean, _
             DeltaRAD As Double
 

@@ -15,7 +15,7 @@ Module MOD_3D_Project
     ''' Forwards to the current Project3D, so after a new project is assigned this returns that
     ''' project's info and not the old one.
     ''' </summary>
-    Function GeneralInfo() As MODprojectInfo.ProjectInformation
+    Function GeneralInfo() As ProjectInfoHelper.ProjectInfo2
 
 
         Return Project3D.GeneralInfo
@@ -96,7 +96,7 @@ Module MOD_3D_Project
         Public fl_ExportBuildingsAsWallSegments As Boolean = False
 
         'GENERAL INFORMATION
-        Public GeneralInfo As New MODprojectInfo.ProjectInformation
+        Public GeneralInfo As New ProjectInfoHelper.ProjectInfo2
         ''' <summary>
         ''' Not created here and stays Nothing until assigned. ReturnListOfDesignSectionNames,
         ''' HasCPTanalysis, HasSPTanalysis and the CPT import methods all index or loop over it, so
@@ -121,13 +121,13 @@ Module MOD_3D_Project
         ''' <summary>
         ''' Arrays, unlike the lists around them, start as Nothing.
         ''' </summary>
-        Public PointLoads As MOD_PointLoads.PointLoad()
-        Public Vehicles As MOD_PointLoads.Vehicle()
+        Public PointLoads As LoadCalculator.PointLoad()
+        Public Vehicles As LoadCalculator.Vehicle()
 
-        Public StoneColumnSections As New List(Of MOD_StoneColumn.StoneColumn)
+        Public StoneColumnSections As New List(Of StoneColumnCalculator.StoneColumn)
 
 
-        Public GeoTextiles As New List(Of MOD_Geogrids.Geotextile)
+        Public GeoTextiles As New List(Of ReinforcementLists.GeoTextile)
 
         Public LoadImports As New List(Of MOD_ExternalLoadImporter.ExternalLoadImporter)
 

@@ -32,7 +32,7 @@ Partial Module MOD_Seismic
                                             ByVal IsRad As Boolean,
                                             ByRef ToHorizontalB As Boolean,
                                             ByRef IsValid As Boolean,
-                                            ByRef OptRecordXML As Boolean, ByRef MyXML As MyXML_Result) As Double
+                                            ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
 
             ' BETA is a local copy so the degree conversion does not touch BetaWall.
             Dim BETA As Double = BetaWall
@@ -224,7 +224,7 @@ Partial Module MOD_Seismic
                                                            ByVal IsRad As Boolean,
                                                            ByRef ToHorizontalB As Boolean,
                                                            ByRef IsValid As Boolean,
-                                                           ByRef OptRecordXML As Boolean, ByRef MyXML As MyXML_Result) As Double
+                                                           ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
 
             ' BETARAW and BETA start equal, and only BETA is turned into the complement later.
             Dim BETARAW As Double = BetaWall 'raw beta value

@@ -22,12 +22,12 @@ Partial Public Class DesignSection
     Public Nstages As Integer     'how many stages are in the design section
     Public StageCur As Integer  'what is the current stage being analyzed
     Public CalculationState As Integer '0 no calculation; 1 partially completed; 2 widely completed (not every segment); 3 completed OK; 5 completed with (internal error)
-    Public ProjectInfo As MODprojectInfo.ProjectInformation
-    Public MyInfo As MODprojectInfo.ProjectInformation
-    Public GlobalXY As MODgraphs.GraphSetting
-    Public SurfaceSettings() As MODgraphs.DataSeriesSettings 'settings to draw surfaces
-    Public WaterSettings() As MODgraphs.DataSeriesSettings 'settings to draw surfaces
-    Public LayerLineSettings() As MODgraphs.DataSeriesSettings
+    Public ProjectInfo As ProjectInfoHelper.ProjectInfo2
+    Public MyInfo As ProjectInfoHelper.ProjectInfo2
+    Public GlobalXY As GraphDrawing2.GraphSettings
+    Public SurfaceSettings() As GraphDrawing2.SeriesStyle 'settings to draw surfaces
+    Public WaterSettings() As GraphDrawing2.SeriesStyle 'settings to draw surfaces
+    Public LayerLineSettings() As GraphDrawing2.SeriesStyle
     Public Water As MODwater.GroundWater 'water profile
     Public Stages() As MOD_StageClass.Stage 'Stages to analyze
     Public UseRightWall As Boolean

@@ -41,7 +41,7 @@ Partial Module MOD_PileClass
         ''' Draws an inactive pile as a dashed grey line. An active pile is drawn in full: grout,
         ''' shaft, casing, fins, helices, header plate and stress labels.
         ''' </summary>
-        Public Sub Draw(ByRef g As Graphics, MyTB As MOD_Helical.Helical_Anchor, MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As MODgraphs.GraphSetting, MyI As MODprojectInfo.ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As System.Drawing.Font, Optional ByRef HasPlate As Boolean = False, Optional ByRef EmbedDX As Double = 0, Optional ByRef Bplate As Double = 0, Optional ByRef Tplate As Double = 0)
+        Public Sub Draw(ByRef g As Graphics, MyTB As MOD_Helical.Helical_Anchor, MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As System.Drawing.Font, Optional ByRef HasPlate As Boolean = False, Optional ByRef EmbedDX As Double = 0, Optional ByRef Bplate As Double = 0, Optional ByRef Tplate As Double = 0)
 
             Dim j As Integer
             Dim p As New Pen(Color.DimGray)
@@ -406,7 +406,7 @@ Partial Module MOD_PileClass
 
         End Sub
 
-        Public Sub DrawHeaderPlate(ByRef g As Graphics, ByRef MyStage As Integer, ByRef EmbedDX As Double, ByRef Tplate As Double, ByRef Bplate As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyG As MODgraphs.GraphSetting, ByRef MyPEN As Pen, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef cos_aplan As Double)
+        Public Sub DrawHeaderPlate(ByRef g As Graphics, ByRef MyStage As Integer, ByRef EmbedDX As Double, ByRef Tplate As Double, ByRef Bplate As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyPEN As Pen, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef cos_aplan As Double)
             Dim MyHP As New HelicPlatePositioned
             Dim EmbedDL As Double = EmbedDX * MyI.ConvDX
             MyHP.B = Bplate

@@ -115,7 +115,7 @@ Partial Module ReportModule
 
         End Function
 
-        Private Shared Function lineLoadReport(ByRef p As Global.LineLoads.LineLoad, ByVal thischoroo As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Private Shared Function lineLoadReport(ByRef p As Global.HelixPile.LineLoads.LineLoad, ByVal thischoroo As Integer) As DevExpress.XtraReports.UI.XtraReport
 
             Try
 

@@ -349,7 +349,7 @@ Partial Module Reports
         End Function
 
 
-        Public Shared Function InsertXMLresults(ByRef MyXML As MyXML_Result) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function InsertXMLresults(ByRef MyXML As FormulaFormatting.FractionBuilder) As DevExpress.XtraReports.UI.XtraReport
             Dim rb = New XtraReportBuilder
             Try
 

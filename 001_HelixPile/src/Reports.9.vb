@@ -188,7 +188,7 @@ Partial Module Reports
         ''' <summary>
         ''' Prints one fin configuration. Any exception returns Nothing.
         ''' </summary>
-        Public Shared Function GenerateFinConfgig(ByRef o As PileFinConfiguration, ByRef MyI As ProjectInformation) As XtraReport
+        Public Shared Function GenerateFinConfgig(ByRef o As PileFinConfiguration, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As XtraReport
             Dim REP1 As New XtraReportBuilder
             Try
                 Call REP1.addText(0, "Fin configuration name: " & o.NAME, SECTION_TEXT_FONT)

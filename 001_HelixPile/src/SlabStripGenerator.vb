@@ -794,7 +794,7 @@ Module MOD_SlabStripGenerator
             Return ls
         End Function
 
-        Public Shared Sub CalculateStripsForFooting(ByRef F As Footing, ByRef MyI As ProjectInformation, ByRef DS As DesignSection, ByVal IndxFT As Integer)
+        Public Shared Sub CalculateStripsForFooting(ByRef F As Footing, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection, ByVal IndxFT As Integer)
             '*( Calculate obtains the maximum moments (factored) etc. from the results by considering the minimum and maximum design cases.*
             '(  Results are stored within each class                                                 *
             '*************************************************************************************************
@@ -851,7 +851,7 @@ Module MOD_SlabStripGenerator
 
         End Sub
         Public Shared Sub CalculateMomentsForStripSegment(ByRef o As SlabStripSegment, ByRef R As List(Of MOD_PileCapResults.PileCapMeshResults),
-                                                   ByRef MyI As ProjectInformation, ByRef F As Footing)
+                                                   ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As Footing)
             '*( Calculate the results of the slab strip segment coordinates and results                           *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
             '*************************************************************************************************
@@ -885,7 +885,7 @@ Module MOD_SlabStripGenerator
 
         End Sub
         Public Shared Sub CalculateMomentsForStripSegmentFE(ByRef o As SlabStripSegment, ByRef R As FEpilegroup3D,
-                                                    ByRef MyI As ProjectInformation, ByRef F As Footing)
+                                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As Footing)
             '*( Calculate the results of the slab strip segment coordinates and results                           *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
             '*************************************************************************************************
@@ -1243,7 +1243,7 @@ Module MOD_SlabStripGenerator
                 Next
             Next
         End Sub
-        Public Shared Function GenerateConcreteSectionFromStripSeg(ByRef o As SlabStripSegment, ByRef H As Double, ByRef MyI As ProjectInformation) As ConcreteSection
+        Public Shared Function GenerateConcreteSectionFromStripSeg(ByRef o As SlabStripSegment, ByRef H As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As ConcreteSection
             Dim j As Integer
             GenerateConcreteSectionFromStripSeg = New ConcreteSection(j)
             GenerateConcreteSectionFromStripSeg.H = H
@@ -1319,7 +1319,7 @@ Module MOD_SlabStripGenerator
 
             Next
         End Sub
-        Public Shared Sub StripSegmentCalculateMcapTopBotUltimate(ByRef o As SlabStripSegment, ByRef CC As ConcreteCode, ByRef Hcap As Double, ByRef MyI As ProjectInformation,
+        Public Shared Sub StripSegmentCalculateMcapTopBotUltimate(ByRef o As SlabStripSegment, ByRef CC As ConcreteCode, ByRef Hcap As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                    ByRef McapTOP As Double, ByRef McapBOT As Double, ByRef vCAPtop As Double, ByRef vCAPbot As Double)
             '**************************************************************
             '* Get The positive and negative moment capacities for each strip segment       *
@@ -1373,7 +1373,7 @@ Module MOD_SlabStripGenerator
             vCAPtop = CRS.ConcreteSection_ShearCapacity(CSB, CC, BB, BE, False, IsSpecial, T_cap, Mcrack <> 0.0, MyI, UseCrack, 0.0, EpsSh, A_Pol)
 
         End Sub
-        Public Shared Sub GenerateFootingCapBars(ByRef FT As Footing, ByRef MyI As ProjectInformation)
+        Public Shared Sub GenerateFootingCapBars(ByRef FT As Footing, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             'dar los bars a los slab strips
             For Each s In FT.SlabStrips
 
@@ -1415,7 +1415,7 @@ Module MOD_SlabStripGenerator
 
 
         End Sub
-        Public Shared Sub GenerateBarsSlabStrip(ByRef o As SlabStripSegment, ByRef ELref As Double, ByRef t As Double, ByRef isPileStrip As Boolean, ByRef MyI As ProjectInformation, ByRef st As SlabStrip)
+        Public Shared Sub GenerateBarsSlabStrip(ByRef o As SlabStripSegment, ByRef ELref As Double, ByRef t As Double, ByRef isPileStrip As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef st As SlabStrip)
             '********************************************************
             '* Generates the reinforcement bars   with coordindates along the slabstrip or the strip segment
             '**************************************************************
@@ -2037,7 +2037,7 @@ Module MOD_SlabStripGenerator
 
             Return HasDesignErrors
         End Function
-        Public Shared Sub PassConcreteSectionToSlabStrip(ByRef o As SlabStripSegment, ByRef C As ConcreteSection, ByRef MyI As ProjectInformation,
+        Public Shared Sub PassConcreteSectionToSlabStrip(ByRef o As SlabStripSegment, ByRef C As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                           ByVal PassTopReinforcement As Boolean, ByVal PassBotReinforcement As Boolean)
             If PassBotReinforcement = True Then
                 o.RBOT.Clear()
@@ -2200,7 +2200,7 @@ Module MOD_SlabStripGenerator
             Next
 
         End Sub
-        Public Shared Function GenerateInitialPunchingZone(ByRef p As FootingPile, ByRef T As Double, ByRef xF() As Double, ByRef yF() As Double, ByRef MyI As ProjectInformation, ByRef F As Footing, ByRef iPILE As Integer, ByRef MyN As Integer, ByVal LookAtTension As Boolean) As PunchingShearPerimeter
+        Public Shared Function GenerateInitialPunchingZone(ByRef p As FootingPile, ByRef T As Double, ByRef xF() As Double, ByRef yF() As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As Footing, ByRef iPILE As Integer, ByRef MyN As Integer, ByVal LookAtTension As Boolean) As PunchingShearPerimeter
             GenerateInitialPunchingZone = New PunchingShearPerimeter
             Dim PdZ As Double = 0.0  'Plate thickness
             If p.UseHeaderPlate Then
@@ -3021,7 +3021,7 @@ Module MOD_SlabStripGenerator
                 F.PunchingResults.RAT_MAX = Math.Max(F.PunchingResults.RAT_MAX, o.RAT_MAX)
             Next
         End Sub
-        Public Shared Sub PunchingShearPerimeterCalcCapEtc(ByRef o As PunchingShearPerimeter, ByRef FT As Footing, ByRef fvc As Double, ByRef MyI As ProjectInformation, ByRef FS As Double, ByRef MyN As Integer, ByVal OptTensionOnly As Boolean)
+        Public Shared Sub PunchingShearPerimeterCalcCapEtc(ByRef o As PunchingShearPerimeter, ByRef FT As Footing, ByRef fvc As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef FS As Double, ByRef MyN As Integer, ByVal OptTensionOnly As Boolean)
             ' Lt is the total length of all perimeter pieces.
             Dim Lt As Double = 0.0
             For Each p In o.PERS

@@ -14,7 +14,7 @@ Class SteelVarSec
     Public ConcreteId As Integer
     Public HasConcrete As Boolean
 
-    Friend SectionConcreteSection As MOD_ConcreteSections.ConcreteSection
+    Friend SectionConcreteSection As SectionModule.ConcreteSection
     Friend DetailedSection As MOD_ConcreteDetailSection.ConcreteDetailedSection
     Friend DetailedSectionYY As MOD_ConcreteDetailSection.ConcreteDetailedSection
     Friend steelbeam As New MOD_SteelBeams.SteelBeam
@@ -443,7 +443,7 @@ Class SteelVarSec
             pos.BM = steelbeam
             SectionConcreteSection.SteelBMS.Add(pos)
     End Sub
-    Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As MOD_ConcreteSections.ConcreteSection)
+    Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As SectionModule.ConcreteSection)
         Name = concretesection.Name
         D = concretesection.H
         HasConcrete = concretesection.SteelSecHasConc

@@ -138,7 +138,7 @@ Partial Module StrutHelpers
                             ByRef MaxX As Double, ByRef MinX As Double, ByRef MaxY As Double,
                             ByRef MinY As Double,
                             ByRef OnlyDrawVisible As Boolean,
-                            ByRef AllStru3Ds As List(Of WallAnalysis.Waler), ByRef AllWallPerim As List(Of WallModel.WallPerimeter),
+                            ByRef AllStru3Ds As List(Of WalerAnalysis.Waler), ByRef AllWallPerim As List(Of WallModel.WallPerimeter),
                              ByRef AllSTRUPerims As List(Of Perimeters2.Perimeter), ByRef w_NORMPerim_DIST As List(Of GeometryHelpers.NodeWithLayers),
                                 ByRef AllLayerIsActive() As Boolean, ByRef ShowLayer As Boolean,
                              ByRef IsPlanRelatedDrawing As Boolean, ByRef DoReference As Boolean, ByRef MyFoundationAnalysisAndDesign As CountryLookup.ProjectModel)

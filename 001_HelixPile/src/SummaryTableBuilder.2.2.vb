@@ -13,7 +13,7 @@ Partial Module SummaryTableBuilder
         Public FemIterations As Integer = 1
         Public ActiveSupportCount As Integer = 1
         Public FEMenableK0Conditions As Boolean = True
-        Public LineLoads As New List(Of Global.LineLoads.LineLoad)
+        Public LineLoads As New List(Of Global.HelixPile.LineLoads.LineLoad)
         Public MomentLoads As New List(Of MomentLoads2.MomentLoad)
         Public Anchors2 As New List(Of PrescribedLoads.PrescribedLoad)
         Public Surcharges As New List(Of SurchargeCalculations.Surcharge)

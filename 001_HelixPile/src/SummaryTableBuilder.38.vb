@@ -403,7 +403,7 @@ Partial Module SummaryTableBuilder
         ''' <param name="a"></param>
         ''' <param name="b"></param>
         ''' <param name="c"></param>
-        Public Sub CopyStage_LineLoads(ByRef a As List(Of Global.LineLoads.LineLoad), ByVal b As Integer, ByVal c As Integer)
+        Public Sub CopyStage_LineLoads(ByRef a As List(Of Global.HelixPile.LineLoads.LineLoad), ByVal b As Integer, ByVal c As Integer)
             Dim iStart As Integer
             Dim iStop As Integer = a.Count - 1
             Dim i1 As Integer = b

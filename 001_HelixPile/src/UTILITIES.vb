@@ -10,7 +10,7 @@ Module MOD_AreaLoad
         Public IsSameAllStages As Boolean
         Public IsFullAreaLoad As Boolean
         Public Load As New List(Of StageAreaLoadParameters)
-        Public Perim As New ModBorings.SurfaceLine
+        Public Perim As New SurfaceLineModule.SurfaceLine
         Public LoadIsNormal As Boolean = True
         Public LoadVector As New MOD_RC_Slab.Node3D
 
@@ -112,7 +112,7 @@ Module MOD_AreaLoad
             If Me.IsSameAllStages = True Then i = 0
             Return Me.Load(i).q
         End Function
-        Public Function ReturnDesignPressure(ByRef MyN As Integer, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef POS_DIR As Integer) As Double
+        Public Function ReturnDesignPressure(ByRef MyN As Integer, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef POS_DIR As Integer) As Double
             ' Only the first case, S(0), of the code's cases is used to pick the factors.
             Return CalculateStageLoad(Me.q(MyN), tempUserCode.S(0), POS_DIR)
         End Function
@@ -218,7 +218,7 @@ Module MOD_AreaLoad
         '*     This function returns the pressure load, q, acting on the selected slab surface
         '*     for a Stage MyStage according to the code user selects and the load group.
         '*******************************************************************************
-        Public Function CalculateStageLoad(ByRef MyF As Double, ByRef S As MOD_SoilCodes.SoilCodeCase, ByRef POS_DIR As Integer) As Double
+        Public Function CalculateStageLoad(ByRef MyF As Double, ByRef S As SoilCodeDefaults.SoilCodeCase, ByRef POS_DIR As Integer) As Double
 
             ' Both factors start at 1, so a Type that no branch below matches is returned
             ' unfactored.

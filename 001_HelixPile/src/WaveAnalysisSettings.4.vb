@@ -11,7 +11,7 @@ Partial Module MOD_WavePressures
         Public Sub GenerateWavePressureBaseValues(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
                                       ByRef HP As MOD_Helical.Helical_Pile,
                                       ByRef ELW As Double, ByRef EL_SUR As Double,
-                                       ByRef MyXML As MOD_XmlResults.MyXML_Result,
+                                       ByRef MyXML As FormulaFormatting.FractionBuilder,
                                        ByRef SIDE As Integer,
                                        ByRef EL_TOP As Double, ByRef EL_MAX As Double,
                                        ByRef ELBOT As Double, ByRef p1_max As Double,

@@ -175,7 +175,7 @@ Partial Module ModMain
                          ByRef DS As MOD_DesignSection.DesignSection,
                      ByRef IncludeFieldSurchargesB As Boolean,
                      ByRef UseCustomLines As Boolean,
-                     ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                     ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                         ByRef IncludeSlabsB As Boolean) As Double
 
         ' In custom-line mode a boring is rebuilt at X from the first layer line, using the global
@@ -206,7 +206,7 @@ Partial Module ModMain
                          ByRef MySoils As List(Of MODsoils.Soil),
                          ByRef DS As MOD_DesignSection.DesignSection,
                      ByRef UseCustomLines As Boolean,
-                     ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                     ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                         ByRef IncludeSlabsB As Boolean,
                         ByRef P3 As Project3D_Deep) As Double
 
@@ -236,7 +236,7 @@ Partial Module ModMain
                          ByRef DS As MOD_DesignSection.DesignSection,
                          ByRef IncludeFieldSurchargesB As Boolean,
                          ByRef UseCustomLineMode As Boolean,
-                         ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                         ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                          ByRef IncludeSlabsB As Boolean,
                          ByRef P3 As Project3D_Deep) As Double
 
@@ -460,7 +460,7 @@ Partial Module ModMain
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef MyB As MOD_BoringClass.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
-                              ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                              ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                               ByRef UseCustomLineMode As Boolean,
                               ByRef UseSlopeCodeB As Boolean,
@@ -507,7 +507,7 @@ Partial Module ModMain
                               ByRef MyST As MOD_StageClass.Stage,
                               ByRef MyB As MOD_BoringClass.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
-                              ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                              ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef UseCustomLineMode As Boolean,
@@ -548,7 +548,7 @@ Partial Module ModMain
                               ByRef MyST As MOD_StageClass.Stage,
                               ByRef MyB As MOD_BoringClass.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
-                              ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                              ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef UseCustomLineMode As Boolean,
@@ -643,7 +643,7 @@ Partial Module ModMain
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef MyB As MOD_BoringClass.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
-                              ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                              ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                                 ByRef UseSlopeSearchCode As Boolean,
                                  ByRef UseSoilNailMassB As Boolean) As MODsoils.Soil

@@ -1,7 +1,7 @@
 Class SlabAreaLoad
     Public qz As Double
     Public applyOnWholeArea As Boolean = True
-    Public PT() As dpoint
+    Public PT() As GraphDrawing2.DataPoint
     Function isInArea(ByVal x As Double, ByVal y As Double)
         Return withinperimeter(x, y)
     End Function
@@ -14,7 +14,7 @@ Class SlabAreaLoad
     ''' <summary>
     ''' pts needs at least one point, as PT(0) is read after the loop.
     ''' </summary>
-    Sub New(ByVal qz As Double, ByVal applyonwholearea As Boolean, ByRef pts() As dpoint)
+    Sub New(ByVal qz As Double, ByVal applyonwholearea As Boolean, ByRef pts() As GraphDrawing2.DataPoint)
         PT = pts
         Me.qz = qz
         Me.applyOnWholeArea = applyonwholearea

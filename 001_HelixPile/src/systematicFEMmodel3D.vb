@@ -174,7 +174,7 @@ Public Class systematicFEMmodel3D
         Next
 
     End Sub
-    Friend Sub PassAreaLoadsToPileCapGroup(ByRef F As Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As General_SoilCode, ByRef DS As DesignSection, ByRef POZ_DIRZ As Double)
+    Friend Sub PassAreaLoadsToPileCapGroup(ByRef F As Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As DesignSection, ByRef POZ_DIRZ As Double)
         For j = 0 To F.MyAreaLoads.Count - 1
 
             ' A load with fewer stage entries than there are stages reuses its last entry: with 3
@@ -212,7 +212,7 @@ Public Class systematicFEMmodel3D
         End If
 
     End Sub
-    Friend Sub PassLineLoadsToPileCapGroup(ByRef F As Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As General_SoilCode, ByVal POS_DIRX As Integer, ByVal POS_DIRY As Integer, ByRef POS_DIRZ As Integer)
+    Friend Sub PassLineLoadsToPileCapGroup(ByRef F As Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal POS_DIRX As Integer, ByVal POS_DIRY As Integer, ByRef POS_DIRZ As Integer)
 
         For ii = 0 To F.MyLinearLoads.Count - 1
             ' The stage index is clamped to the last defined load, as for area loads.

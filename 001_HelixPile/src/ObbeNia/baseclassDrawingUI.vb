@@ -21,7 +21,7 @@ Public MustInherit Class baseclassDrawingUI
 
     Friend ContextMenu As ContextMenuBuilder
 
-    Friend LayerPanel As Global.LayerPanel
+    Friend LayerPanel As Global.HelixPile.LayerPanel
 
     Friend IsMouseOutside As Object = False
     Friend CtrlDown As Boolean = False

@@ -13,7 +13,7 @@ Partial Module MOD_DeepCalculator
         ''' part of the footing path. A failure at one point does not stop the others.
         ''' </summary>
         Public Shared Sub WaveCalculationsFootingSideWalls(ByRef MyN As Integer, ByRef F As Footing, ByRef DS As DesignSection, ByRef P3 As Project3D_Deep,
-                                                           ByRef tempUserCode As General_SoilCode, ByRef UseStandardFactor As Boolean, ByRef StandardFactor As Double)
+                                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseStandardFactor As Boolean, ByRef StandardFactor As Double)
 
             If F.SideWalls.Count = 0 Then Return
 
@@ -128,7 +128,7 @@ Partial Module MOD_DeepCalculator
         ''' Same exposure test as the wave case, but it feeds ASCE 7 flood pressures, using a shape
         ''' code and a width derived from the footing.
         ''' </summary>
-        Public Shared Sub FlowCalculationsFooringSideWalls(ByRef MyN As Integer, ByRef F As Footing, ByRef DS As DesignSection, ByRef tempUserCode As General_SoilCode,
+        Public Shared Sub FlowCalculationsFooringSideWalls(ByRef MyN As Integer, ByRef F As Footing, ByRef DS As DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                            ByRef UseStandardFactor As Boolean, ByRef StandardFactor As Double)
 
             If F.SideWalls.Count = 0 Then Return
