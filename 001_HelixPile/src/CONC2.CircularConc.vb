@@ -51,9 +51,9 @@ Friend Class ConcreteOctaSec
     Public nameTrans As String
     Public ShearSpace As Double
     Friend SectionConcreteSection As ConcreteSection
-    Friend DetailedSection As ConcreteDetailedSection
+    Friend DetailedSection As SectionAnalysis.SectionState
     Friend SectionConcreteSectionYY As ConcreteSection
-    Friend DetailedSectionYY As ConcreteDetailedSection
+    Friend DetailedSectionYY As SectionAnalysis.SectionState
     ''' <summary>
     ''' If true, the reinforcement is manually defined by the user
     ''' </summary>

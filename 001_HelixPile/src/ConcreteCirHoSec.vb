@@ -11,9 +11,9 @@ Friend Class ConcreteCirHoSec
 
 
     Friend SectionConcreteSection As ConcreteSection
-    Friend DetailedSection As ConcreteDetailedSection
+    Friend DetailedSection As SectionAnalysis.SectionState
     Friend SectionConcreteSectionYY As ConcreteSection
-    Friend DetailedSectionYY As ConcreteDetailedSection
+    Friend DetailedSectionYY As SectionAnalysis.SectionState
     Public hasUserDefinedReinforcement As Boolean
     Public UserRebars As New List(Of ReinforcementLayer)
     Public hasSteelBeams As Boolean

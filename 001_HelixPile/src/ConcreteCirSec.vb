@@ -26,9 +26,9 @@ Friend Class ConcreteCirSec
     Public sh As Double
 
     Friend SectionConcreteSection As ConcreteSection
-    Friend DetailedSection As ConcreteDetailedSection
+    Friend DetailedSection As SectionAnalysis.SectionState
     Friend SectionConcreteSectionYY As ConcreteSection
-    Friend DetailedSectionYY As ConcreteDetailedSection
+    Friend DetailedSectionYY As SectionAnalysis.SectionState
 
     Public hasUserDefinedReinforcement As Boolean
     Public UserRebars As New List(Of ReinforcementLayer)
@@ -784,7 +784,7 @@ Friend Class ConcreteCirSec
         SectionConcreteSection.ModifyUnits(U, DoRound)
         ParametrizationFromConcreteSection(SectionConcreteSection)
     End Sub
-    Friend Sub WizardInputSteel(ByRef beam As SteelBeam, ByRef internal As Boolean)
+    Friend Sub WizardInputSteel(ByRef beam As SteelBeamXml.SteelBeamSection, ByRef internal As Boolean)
 
         hasSteelBeams = True
         Dim bb As New PositionedSteelBeam

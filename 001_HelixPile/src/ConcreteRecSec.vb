@@ -39,10 +39,10 @@ Friend Class ConcreteRecSec
 
     Public ShearSpace As Single
     Friend SectionConcreteSection As ConcreteSection
-    Friend DetailedSection As ConcreteDetailedSection
+    Friend DetailedSection As SectionAnalysis.SectionState
     'Transverse
     Friend SectionConcreteSectionYY As ConcreteSection
-    Friend DetailedSectionYY As ConcreteDetailedSection
+    Friend DetailedSectionYY As SectionAnalysis.SectionState
 
     'User reinforcement
     Public hasUserDefinedReinforcement As Boolean

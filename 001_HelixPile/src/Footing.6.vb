@@ -459,7 +459,7 @@ Partial Module MOD_Footings
         Public MyPile As New Pile
         Public PileIsFixed As Boolean
         Public UserPY As New PYgroupFactors
-        Public DET As New ConcreteDetailedSection
+        Public DET As New SectionAnalysis.SectionState
         Public EmbedmentIntoCap As Double = -1.0
         Public UseHeaderPlate As Boolean = False
         Public PlateB As Double = 0.0

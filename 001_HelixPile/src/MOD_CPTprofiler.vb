@@ -30,7 +30,7 @@ Module MOD_CPTprofiler
         Public HsameLayer As Double
 
 #Region "set up cpt profile and change soil layering and soil properties based on analyzing cpt results"
-        Public Sub SetSoilsAndBoringsMultCPTS(ByRef c As List(Of CPTlog), ByRef SL As List(Of Soil), ByRef B As List(Of Boring), ByVal MATCH_TOL_SU As Double, ByRef MATCH_TOL_DEG As Double, ByRef MATCH_TOL_GAMMA As Double, ByRef DS() As DesignSection, ByRef P3 As Project3D_Deep)
+        Public Sub SetSoilsAndBoringsMultCPTS(ByRef c As List(Of CptAnalysis.CptSounding), ByRef SL As List(Of Soil), ByRef B As List(Of Boring), ByVal MATCH_TOL_SU As Double, ByRef MATCH_TOL_DEG As Double, ByRef MATCH_TOL_GAMMA As Double, ByRef DS() As DesignSection, ByRef P3 As Project3D_Deep)
             '
             Dim u As Integer = c.Count - 1
             Dim C1(u) As CPTprofilerList
@@ -292,7 +292,7 @@ Module MOD_CPTprofiler
 
         ' returns a cp profile starting from  CP
         '
-        Public Function SetCPSoilProfiles(ByRef ELref As Double, ByRef C As CPTlog, ByRef gwater As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As List(Of CPTprofiler)
+        Public Function SetCPSoilProfiles(ByRef ELref As Double, ByRef C As CptAnalysis.CptSounding, ByRef gwater As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As List(Of CPTprofiler)
             '
             SetFromCPTlog(C, MyI)
 
@@ -411,7 +411,7 @@ Module MOD_CPTprofiler
         ''' Single-CPT path. The soils are appended to SL, and MyB is rebuilt with a default top
         ''' layer plus one layer per profile.
         ''' </summary>
-        Public Sub SetSoilTypesAndBoring(ByRef ELref As Double, ByRef SL As List(Of Soil), ByRef C As CPTlog, ByRef MyB As Boring, ByRef gwater As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByVal ResetSoils As Boolean = False, Optional ByVal SetFromNormalDist As Boolean = False)
+        Public Sub SetSoilTypesAndBoring(ByRef ELref As Double, ByRef SL As List(Of Soil), ByRef C As CptAnalysis.CptSounding, ByRef MyB As Boring, ByRef gwater As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByVal ResetSoils As Boolean = False, Optional ByVal SetFromNormalDist As Boolean = False)
             Dim s1 As New List(Of CPTprofiler)
             '
             SetFromCPTlog(C, MyI)
@@ -461,7 +461,7 @@ Module MOD_CPTprofiler
             '
         End Sub
         '
-        Public Sub SetFromCPTlog(ByRef C As CPTlog, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByVal IsRad As Boolean = False, Optional ByVal OptAdjustE As Boolean = True, Optional ByVal AdjustKoOCR As Boolean = True)
+        Public Sub SetFromCPTlog(ByRef C As CptAnalysis.CptSounding, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByVal IsRad As Boolean = False, Optional ByVal OptAdjustE As Boolean = True, Optional ByVal AdjustKoOCR As Boolean = True)
             ' 
             ' assume that K0 is the mean 
             CP.Clear()

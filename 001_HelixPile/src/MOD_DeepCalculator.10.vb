@@ -13,7 +13,7 @@ Partial Module MOD_DeepCalculator
 #Region "Surcharge loads due to strip loadsN Calculation"
 
 
-        Public Shared Sub SetUp_SoilSpringStrengthsOneStage_CustomLine(ByRef MyN As Integer, ByRef MyB As MOD_BoringClass.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData,
+        Public Shared Sub SetUp_SoilSpringStrengthsOneStage_CustomLine(ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData,
                                                             ByRef MySoils As List(Of MODsoils.Soil),
                                                             ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet,
                                                             ByRef DS As MOD_DesignSection.DesignSection,

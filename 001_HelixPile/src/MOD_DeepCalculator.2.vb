@@ -158,7 +158,7 @@ Partial Module MOD_DeepCalculator
         ''' by that sum gives the flow rate. Each node's pressure comes from stepping the total head
         ''' down the face by flow rate times segment length over Kz.
         ''' </summary>
-        Public Shared Sub Water_SimpleFlow(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByVal MyBL As MOD_BoringClass.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef GW As MODwater.GroundWater, ByRef MyScratch As MOD_ScratchWriter.ScratchWriter, ByVal MyBR As MOD_BoringClass.Boring)
+        Public Shared Sub Water_SimpleFlow(ByVal MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, ByRef MyGWT As MODwater.GroundWaterStageData, ByVal MyBL As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef GW As MODwater.GroundWater, ByRef MyScratch As MOD_ScratchWriter.ScratchWriter, ByVal MyBR As BoringHelpers.Boring)
 
             'calculate total flow rate
             'convert to equivalent distributed loads on front and back side of wall

@@ -144,7 +144,7 @@ Partial Module MOD_DeepCalculator
         ''' Fills the left side spring properties (SpLI and SpLJ) for stage MyN from the layers of
         ''' MyB. Layers are indexed from 1.
         ''' </summary>
-        Public Shared Sub SetLeftSideSprings(ByRef MyB As Boring, ByRef MyN As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As List(Of Stage), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As DesignSection, ByRef Soils As List(Of Soil), ByRef SUPROFS As List(Of SuProfile))
+        Public Shared Sub SetLeftSideSprings(ByRef MyB As Boring, ByRef MyN As Integer, ByRef MyW As WallResults, ByRef MySoils As List(Of Soil), ByRef MyST As List(Of Stage), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As DesignSection, ByRef Soils As List(Of Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
 
             Dim NumLinesL As Integer
             Dim UndrainedAnalysisOn As Boolean

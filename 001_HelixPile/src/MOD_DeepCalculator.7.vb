@@ -73,7 +73,7 @@ Partial Module MOD_DeepCalculator
 #End Region
 #Region "Setup SoilSprings CPT"
         Public Shared Sub Setup_SoilSpringStrengthsCPT(ByRef MyW As WallResults, ByRef SL_EQ As Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection,
-                                                       ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CPTlog), ByRef MyN As Integer, ByRef MySoils As List(Of Soil), ByRef MyST As Stage,
+                                                       ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MyN As Integer, ByRef MySoils As List(Of Soil), ByRef MyST As Stage,
                                                        ByRef Borings As List(Of Boring))
             ' The CPT index must lie within the list, otherwise no CPT adjustment is made for this
             ' stage.
@@ -88,7 +88,7 @@ Partial Module MOD_DeepCalculator
                 End If
             End If
         End Sub
-        Public Shared Sub SetUp_SoilSpringStrengthsCPTbase(ByRef MyW As WallResults, ByRef MyCPT As CPTlog, ByRef SL_EQ As Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
+        Public Shared Sub SetUp_SoilSpringStrengthsCPTbase(ByRef MyW As WallResults, ByRef MyCPT As CptAnalysis.CptSounding, ByRef SL_EQ As Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                            ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyN As Integer, ByRef YgroundInit As Double, ByRef MySoils As List(Of Soil), ByRef MyST As Stage)
             ' Each node carries four springs: left I/J and right I/J. Left springs use SvL and
             ' right springs use SvR. Column 0 is the initial stress and column MyN is the current
@@ -108,7 +108,7 @@ Partial Module MOD_DeepCalculator
                 End If
             Next
         End Sub
-        Public Shared Sub Setup_SoilSpringStrengthCPT(ByRef YgroundInit As Double, ByRef MyEL As Double, ByRef MySP As MOD_SoilSpringDeepEX.SoilSpring, ByRef MyCPT As CPTlog, ByRef MyN As Integer,
+        Public Shared Sub Setup_SoilSpringStrengthCPT(ByRef YgroundInit As Double, ByRef MyEL As Double, ByRef MySP As MOD_SoilSpringDeepEX.SoilSpring, ByRef MyCPT As CptAnalysis.CptSounding, ByRef MyN As Integer,
                                                       ByRef SL_EQ As Soil_Equations, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySVE As Double, ByRef IsRAD As Boolean,
                                                       ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVEcurrent As Double, ByRef MySoils As List(Of Soil), ByRef MyST As Stage)
             ' This is the depth below the initial ground level. For example, ground 12 and node 5
@@ -346,7 +346,7 @@ Partial Module MOD_DeepCalculator
 
         Public Shared Sub SetUp_SoilSpringStandardProp_BASE(ByRef MyB As Boring, ByRef MyW As WallResults, ByRef MyST As List(Of Stage), ByRef MyGWT As GroundWater,
                                                             ByRef MySoils As List(Of Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As DesignSection, ByRef CheckActivationsB As Boolean,
-                                                            ByRef Soils As List(Of Soil), ByRef SUPROFS As List(Of SuProfile))
+                                                            ByRef Soils As List(Of Soil), ByRef SUPROFS As List(Of ProfileStore.Profile))
             Dim nL As Integer = MyB.Nlayers()
             Dim ns As Integer = MyST.Count - 1
 

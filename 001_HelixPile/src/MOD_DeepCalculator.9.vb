@@ -10,7 +10,7 @@ Partial Module MOD_DeepCalculator
         ''' to Nlayers.
         ''' </summary>
         Public Shared Sub SetUp_SoilSpringStrengthsOneStage_BASE(ByRef MyN As Integer,
-                                            ByRef MyB As MOD_BoringClass.Boring,
+                                            ByRef MyB As BoringHelpers.Boring,
                                             ByRef MyW As MOD_WallResults.WallResults,
                                             ByRef MyST As MOD_StageClass.Stage,
                                             ByRef MyGWT As MODwater.GroundWaterStageData,

@@ -68,7 +68,7 @@ Partial Module MOD_DeepCalculator
                 Next
             End If
         End Sub
-        Public Shared Sub SetUpSideWallElevations(ByRef MyB As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyWres As MOD_WallResults.WallBeamResults)
+        Public Shared Sub SetUpSideWallElevations(ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyWres As MOD_WallResults.WallBeamResults)
             Dim myStages As Integer = DS.GetNumberOfStages()
             '
             Dim ELsurface As Double
@@ -318,7 +318,7 @@ Partial Module MOD_DeepCalculator
                                                                             ByRef DS As MOD_DesignSection.DesignSection,
                                                                             ByRef MyST As MOD_StageClass.Stage,
                                                                             ByRef MyGWT As MODwater.GroundWater,
-                                                                            ByRef MyB As MOD_BoringClass.Boring,
+                                                                            ByRef MyB As BoringHelpers.Boring,
                                                                             ByRef MySoils As List(Of MODsoils.Soil),
                                                                             ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                                             ByRef UseCustomLineMode As Boolean,
@@ -339,7 +339,7 @@ Partial Module MOD_DeepCalculator
         ''' Summary of all used water distribution models
         ''' </summary>
         Public Shared Sub Calculate_WaterPressures(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, _
-                                                   ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MyBR As MOD_BoringClass.Boring, _
+                                                   ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MyBR As BoringHelpers.Boring, _
                                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of MODsoils.Soil), _
                                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                                    ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByVal PlaceWaterPressuresFlowNet As Boolean, _

@@ -109,8 +109,8 @@ Partial Module MOD_DesignSection
 
     Public Class TrapLoadGroup
 
-        Public myLoads As New List(Of BasicLoadTrap)
-        Public Combinations As New List(Of BasicLoadTrap)
+        Public myLoads As New List(Of Loads.StagedLoad)
+        Public Combinations As New List(Of Loads.StagedLoad)
         Public alongPile As Boolean = True
 
         Public Sub New()

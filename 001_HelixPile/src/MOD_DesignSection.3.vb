@@ -341,7 +341,7 @@ Partial Module MOD_DesignSection
 
     Public Sub DrawMyBorings(ByRef g As Graphics,
     ByRef MyWidth As Integer, ByRef MyHeight As Integer,
-    MyB As List(Of MOD_BoringClass.Boring),
+    MyB As List(Of BoringHelpers.Boring),
     ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2,
     MyXo As Integer,
     MyYo As Integer, MyNst As Integer, ByRef DS As DesignSection, ByRef ShowTransparentB As Boolean, ByRef TransLevel As Integer, ByRef MyFont As Font, ByRef MyFontC As Font, ByRef DrawOnSideB As Boolean, ByRef BoringIsDrawnOnRightB As Boolean, ByRef Soils As List(Of MODsoils.Soil))

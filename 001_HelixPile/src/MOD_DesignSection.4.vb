@@ -18,7 +18,7 @@ Partial Module MOD_DesignSection
 
         MODgraphs.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
     End Sub
-    Public Sub DrawFillArea(ByRef g As Graphics, ByRef target As Object, MyS() As ModBorings.Surface, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, MyB As MOD_BoringClass.Boring, ByRef DS As DesignSection, ByRef MyFont As Font)
+    Public Sub DrawFillArea(ByRef g As Graphics, ByRef target As Object, MyS() As ModBorings.Surface, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, MyB As BoringHelpers.Boring, ByRef DS As DesignSection, ByRef MyFont As Font)
 
         ' =================== INITIALIZE ===================
         Dim i As Integer

@@ -243,7 +243,7 @@ Module MOD_DownDrag
         ''' Lz is the straight-line distance of each point from point 0. For example, points (0,0,0)
         ''' and (3,0,-4) are 5 apart.
         ''' </summary>
-        Public Shared Function GenerateTrapezoidalLoadListForDownDrag(ByRef STRP As StressPoint, ByRef Lneutral As Double) As List(Of BasicLoadTrap)
+        Public Shared Function GenerateTrapezoidalLoadListForDownDrag(ByRef STRP As StressPoint, ByRef Lneutral As Double) As List(Of Loads.StagedLoad)
             Dim MYN As Integer = STRP.tf_shaft.GetUpperBound(0)
             Dim Lz(MYN) As Double
             For i As Integer = 0 To MYN

@@ -625,7 +625,7 @@ Module MOD_Draw2DPlan
         g.DrawString(MyText, MyFontMedium, Brushes.Black, XPc, YPc)
 
     End Sub
-    Public Sub DrawPlan_Beam(ByRef g As Graphics, ByRef MyBM As SteelBeam, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLP As Double, ByRef SCL As Double, ByRef NN1 As NODE, ByRef NN2 As NODE, ByRef BETA As Double, ByRef C_Off As Double, ByRef AutoC_off As Boolean, ByRef THETA1 As Double, ByRef THETA2 As Double, ByRef GRPD As Drawing2D.GraphicsPath, ByRef MyFillBrush As Brush)
+    Public Sub DrawPlan_Beam(ByRef g As Graphics, ByRef MyBM As SteelBeamXml.SteelBeamSection, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLP As Double, ByRef SCL As Double, ByRef NN1 As NODE, ByRef NN2 As NODE, ByRef BETA As Double, ByRef C_Off As Double, ByRef AutoC_off As Boolean, ByRef THETA1 As Double, ByRef THETA2 As Double, ByRef GRPD As Drawing2D.GraphicsPath, ByRef MyFillBrush As Brush)
 
         Dim MyPenREF As New Pen(Color.DimGray)
         Dim I As Integer, XPI1 As Integer, YPI1 As Integer, XPI2 As Integer, YPI2 As Integer
@@ -1230,7 +1230,7 @@ L0:
     ''' <summary>
     ''' Fewer than two nodes draws nothing. CloseFigure adds the return edge to the first node.
     ''' </summary>
-    Public Sub DrawClosedNodePathPlan(ByRef L As List(Of Node3D), ByRef g As Graphics, ByRef xo As Integer, ByRef yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyPEN As Pen)
+    Public Sub DrawClosedNodePathPlan(ByRef L As List(Of SlabReinforcement.SlabPoint), ByRef g As Graphics, ByRef xo As Integer, ByRef yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyPEN As Pen)
         Dim J As Integer
         If L.Count <= 1 Then Exit Sub
 

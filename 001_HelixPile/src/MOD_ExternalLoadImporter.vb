@@ -104,7 +104,7 @@ Module MOD_ExternalLoadImporter
         ''' Lower-left corner of all connection points, or Nothing when there are no items. Points
         ''' (3, 1) and (-2, 5) give (-2, 1). Z stays at its default.
         ''' </summary>
-        Public Function ReturnMinXY() As Node3D
+        Public Function ReturnMinXY() As SlabReinforcement.SlabPoint
             If Items Is Nothing Then Return Nothing
             If Items.Count = 0 Then Return Nothing
             Dim outV As New Node3D
@@ -121,7 +121,7 @@ Module MOD_ExternalLoadImporter
         ''' <summary>
         ''' Upper-right corner of all connection points. Points (3, 1) and (-2, 5) give (3, 5).
         ''' </summary>
-        Public Function ReturnMaxXY() As Node3D
+        Public Function ReturnMaxXY() As SlabReinforcement.SlabPoint
             If Items Is Nothing Then Return Nothing
             If Items.Count = 0 Then Return Nothing
             Dim outV As New Node3D
@@ -144,7 +144,7 @@ Module MOD_ExternalLoadImporter
     Public Class ExternalLoadConnection
         Public TAG As String
         Public JointName As String
-        Public PT As New Node3D
+        Public PT As New SlabReinforcement.SlabPoint
         Public DeepFNDTYPE As Integer = 0 'Intended type of the foundation: 0 = single support, 1 = footing (pile cap)
         ''' <summary>
         ''' -1 means unassigned. ImportLoadsToDesignSections then assigns a section and writes its

@@ -22,7 +22,7 @@ Partial Module MOD_FitSettlementAnalysis
         PYsettlement As PYresponse,
         ByRef MyCalc As MOD_PileSettlementAnalysis.PileAnalysisCalculator,
         ByRef P3 As MOD_3D_Project.Project3D_Deep,
-        MyB As MOD_BoringClass.Boring,
+        MyB As BoringHelpers.Boring,
         DS As MOD_DesignSection.DesignSection,
         SP As MOD_Helical.Helical_Pile,
         MyST As Helical_Analysis_Settings,

@@ -7,7 +7,7 @@ Module MOD_FootingSettlements
     ''' compression. The order matters: p and q need all six increments, FindFailurePt needs p and
     ''' q, and ElementSettlement needs ptf.
     ''' </summary>
-    Public Sub SetSoilElemIncrement(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As MOD_BoringClass.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of MODsoils.Soil),
+    Public Sub SetSoilElemIncrement(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                     ByRef P As List(Of SimplePointLoad), ByRef BottomEL As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef FC As FootingSettlementCalculator,
                                     ByRef OptUseBearingLimit As Boolean, ByRef OptConsiderOnlyPositiveIncrement As Boolean, ByRef LoadMethod As Integer, qExpCorrectionMethod As Integer, qRatio As Double,
                                     ByRef Soils As List(Of MODsoils.Soil))
@@ -41,7 +41,7 @@ Module MOD_FootingSettlements
     ''' Stores the vertical stress increase under the ultimate loads. ElementSettlement uses it as
     ''' the bearing limit of the element.
     ''' </summary>
-    Public Sub SetQultVerticalStressConditions(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As MOD_BoringClass.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of MODsoils.Soil),
+    Public Sub SetQultVerticalStressConditions(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                ByRef Pult As List(Of SimplePointLoad), ByRef BottomEL As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef FC As FootingSettlementCalculator,
                                                ByRef OptConsiderPosStress As Boolean, ByRef LoadMethod As Integer, OptConsiderDepthLim As Double, ByRef Zlim As Double, ByRef qADD As Double, ByRef qSlope As Double)
         c.dsv_qBearingCap = FC.StressSzIncreaseAtPoint(x, y, c.z, B, zSurface, MySoils, Pult, BottomEL, DS, OptConsiderPosStress, LoadMethod)
@@ -242,7 +242,7 @@ Module MOD_FootingSettlements
         ''' Returns the footing settlement at one load step for the column at x, y. P is the current
         ''' load set and Pult the ultimate one.
         ''' </summary>
-        Public Function SettlementFromLoadList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As MOD_BoringClass.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef P As List(Of SimplePointLoad), ByRef BottomEL As Double,
+        Public Function SettlementFromLoadList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef P As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef Pult As List(Of SimplePointLoad), ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, OptConsiderBelowInf As Boolean,
                                                 ByRef Zfoot As Double, ByRef Bwidth As Double, ByRef qBearing As Double, OptCorrectionModeEXP As Integer, ByRef qBearRatio As Double) As Double
             'initialize the MySC with the soil column elements
@@ -338,7 +338,7 @@ Module MOD_FootingSettlements
         ''' Elements cover every boring layer from EL(1) down, not only below the footing. The
         ''' stress routines give zero vertical increase to elements at or above the loads.
         ''' </summary>
-        Public Function SetListOfSoilsColElements(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As MOD_BoringClass.Boring, ByRef bottomEL As Double,
+        Public Function SetListOfSoilsColElements(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef bottomEL As Double,
                                                ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As List(Of SimpleSoilCol)
             'Start from the footing bottom and write all the soil column elements
             Dim val As New List(Of SimpleSoilCol)
@@ -358,7 +358,7 @@ Module MOD_FootingSettlements
             Return val
         End Function
         Private Sub AddSoilColElementsToList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of MODsoils.Soil), ByRef val As List(Of SimpleSoilCol), ByRef EL1 As Double, ByRef EL2 As Double, ByRef iL As Integer,
-                                             ByRef B As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
+                                             ByRef B As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             Dim H As Double = EL1 - EL2
             If H > 0 Then
                 ' Integer conversion rounds, and DELTAZ must be positive. Example: H 5 and DELTAZ
@@ -401,7 +401,7 @@ Module MOD_FootingSettlements
                 Next
             End If
         End Sub
-        Public Function StressSzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As MOD_BoringClass.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressSzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                 ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                 ByRef DS As MOD_DesignSection.DesignSection, ConsiderOnlyPositiveIncrement As Boolean, LoadMethod As Integer) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -448,7 +448,7 @@ Module MOD_FootingSettlements
             Return TotalSigmaDef
         End Function
 
-        Public Function StressSxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As MOD_BoringClass.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressSxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                 ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                      ByRef DS As MOD_DesignSection.DesignSection, ConsiderDirection As Integer, ByRef METHOD As Integer) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -545,7 +545,7 @@ Module MOD_FootingSettlements
             End Select
             Return TotalSigmaDef
         End Function
-        Public Function StressSyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As MOD_BoringClass.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressSyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                 ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                      ByRef DS As MOD_DesignSection.DesignSection, ByRef ConsiderDirection As Integer, ByRef METHOD As Integer) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -638,7 +638,7 @@ Module MOD_FootingSettlements
             End Select
             Return TotalSigmaDef
         End Function
-        Public Function StressTxyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As MOD_BoringClass.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressTxyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                      ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                      ByRef DS As MOD_DesignSection.DesignSection) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -660,7 +660,7 @@ Module MOD_FootingSettlements
 
             Return TotalSigmaDef
         End Function
-        Public Function StressTyzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As MOD_BoringClass.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressTyzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                  ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                  ByRef DS As MOD_DesignSection.DesignSection) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -682,7 +682,7 @@ Module MOD_FootingSettlements
 
             Return TotalSigmaDef
         End Function
-        Public Function StressTzxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As MOD_BoringClass.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressTzxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                  ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                  ByRef DS As MOD_DesignSection.DesignSection) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.

@@ -272,7 +272,7 @@ Partial Module MOD_Footings
                 Return True
             End If
         End Function
-        Public Function ReturnPlanNodeList(ByRef MyN As Integer) As List(Of Node3D)
+        Public Function ReturnPlanNodeList(ByRef MyN As Integer) As List(Of SlabReinforcement.SlabPoint)
             Dim MyList As New List(Of Node3D)
             ' Corners of the Bx by By rectangle, rotated by THETA about the footing center; MyN
             ' does not affect the result.
@@ -342,7 +342,7 @@ Partial Module MOD_Footings
                 Next j
             Next i
         End Sub
-        Public Sub AddListOfPilesAtPositions(ByRef localPOS As List(Of Node3D), ByRef PROTOTYPE_PILE As Helical_Pile, ByRef iP1 As Integer)
+        Public Sub AddListOfPilesAtPositions(ByRef localPOS As List(Of SlabReinforcement.SlabPoint), ByRef PROTOTYPE_PILE As Helical_Pile, ByRef iP1 As Integer)
             ' Subroutine/Function Description:
             ' Adds a list of piles at given positions relative to a reference coordinate.
             ' A copy of the prototype pile will be used as reference.

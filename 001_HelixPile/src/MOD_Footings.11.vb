@@ -10,7 +10,7 @@ Partial Module MOD_Footings
         ''' origin (skipped when THETA is 0) and then shifted by the footing plan position x, y.
         ''' Elevation z is not involved.
         ''' </summary>
-        Public Function GetLoadGroupPlanCoordianate(ByRef L As LoadGroup) As Node3D
+        Public Function GetLoadGroupPlanCoordianate(ByRef L As LoadGroup) As SlabReinforcement.SlabPoint
 
             Dim mynode As New Node3D
             mynode.X = L.X
@@ -67,7 +67,7 @@ Partial Module MOD_Footings
         End Function
 
 
-        Public Function ReturnListOfInterectionsAlongLinePath(ByRef PTREF As NODE, ByRef ANGradref As Double) As List(Of Node3D)
+        Public Function ReturnListOfInterectionsAlongLinePath(ByRef PTREF As NODE, ByRef ANGradref As Double) As List(Of SlabReinforcement.SlabPoint)
 
             Dim ptx() As Double
             Dim pty() As Double
@@ -229,7 +229,7 @@ Partial Module MOD_Footings
 
         End Sub
 
-        Public Overloads Function ReturnMinMaxPTSatVector(ByRef AngREF As Double) As List(Of Node3D)
+        Public Overloads Function ReturnMinMaxPTSatVector(ByRef AngREF As Double) As List(Of SlabReinforcement.SlabPoint)
 
             'In this function we have to compute the pts PTSATVECTOR to compute vertical line distance 
             'and then define if the column is opposite or just on one side

@@ -130,7 +130,7 @@ Partial Module MOD_Footings
             Dim MyPF As PileResults3D = MyPile.MyRes.StressPoints(MyN).PYpileRES3D(0)
 
         End Sub
-        Public Function ReturnHeaderPlateCoordinatePath(ByRef MyI As ProjectInfoHelper.ProjectInfo2, IsCompression As Boolean, ByRef THETAfootDEG As Double) As List(Of Node3D)
+        Public Function ReturnHeaderPlateCoordinatePath(ByRef MyI As ProjectInfoHelper.ProjectInfo2, IsCompression As Boolean, ByRef THETAfootDEG As Double) As List(Of SlabReinforcement.SlabPoint)
 
             Dim NewPath As New List(Of Node3D)
             ' This is the half width. PlateB 12 with ConvDX 1 puts each edge 6 from the centre.

@@ -10,7 +10,7 @@ Partial Module MOD_Footings
         ''' Corners run (+Bx/2, -By/2), (-Bx/2, -By/2), (-Bx/2, +By/2), (+Bx/2, +By/2) around the
         ''' centre. For example x = 0, y = 0, Bx = 2, By = 4 gives (1,-2), (-1,-2), (-1,2), (1,2).
         ''' </summary>
-        Public Function ReturnAdjustedPath(ByRef xWall As Double, ByRef yWall As Double, ByRef THETAdeg As Double, ByRef MyN1 As Integer) As List(Of Node3D)
+        Public Function ReturnAdjustedPath(ByRef xWall As Double, ByRef yWall As Double, ByRef THETAdeg As Double, ByRef MyN1 As Integer) As List(Of SlabReinforcement.SlabPoint)
             Dim xP(3) As Double
             Dim yP(3) As Double
             xP(0) = x + Bx / 2
@@ -40,7 +40,7 @@ Partial Module MOD_Footings
         ''' The centre does not move under the footing's own rotation, so only the wall transform is
         ''' applied.
         ''' </summary>
-        Public Function ReturnTransformedCenterCoord(ByRef xWall As Double, ByRef yWall As Double, ByRef THETAdeg As Double, ByRef MyN1 As Integer) As Node3D
+        Public Function ReturnTransformedCenterCoord(ByRef xWall As Double, ByRef yWall As Double, ByRef THETAdeg As Double, ByRef MyN1 As Integer) As SlabReinforcement.SlabPoint
             Dim xP(0) As Double
             Dim yP(0) As Double
             xP(0) = x

@@ -47,14 +47,14 @@ Partial Module MOD_Footings
         Public DetectPathPlan As MOD_NewDrawingFunctions.DetectionPath
         '-----------------------------------------------------
         Public Piles As New List(Of FootingPile)
-        Public RES As New MOD_PileCapResults.PileCapResults
+        Public RES As New DeformationPlotHelpers.PileCapResults
         ' DESIGN OPTIONS
         Public PilesAreFixed As Boolean
         Public PileCapLatLoadSharePercent As Double
         Public LoadingMode As Integer = 0
         Public Const LoadingModeType_OneLoad As Integer = 0
         Public Const LoadingModeType_LoadGroups As Integer = 1
-        Public MyLoads As New List(Of MOD_LoadGroup.LoadGroup) ' Used for multiple load cases (up to 12 and up to 10 loading groups
+        Public MyLoads As New List(Of Loads.LoadGroup) ' Used for multiple load cases (up to 12 and up to 10 loading groups
         Public LateralGroupMode As Integer = 0
         Public VerticalGroupMode As Integer = 0
         Public Const GroupMode_Ignore As Integer = -1
@@ -80,8 +80,8 @@ Partial Module MOD_Footings
         Public RunTimeSidewallSprings As New List(Of slabSpring)
         Public RestrainSlabSprings As New List(Of slabSpring)
         Public pilegroupAnalysis As MOD_PyPileGroup.Pilegroup 'PyPile pilegroup object
-        Public CapMeshResults As New List(Of MOD_PileCapResults.PileCapMeshResults)
-        Public CapMeshResultsDyn As New List(Of List(Of MOD_PileCapResults.PileCapMeshResults))
+        Public CapMeshResults As New List(Of DeformationPlotHelpers.DeformationPlot)
+        Public CapMeshResultsDyn As New List(Of List(Of DeformationPlotHelpers.DeformationPlot))
         Public soilMeshResults As New List(Of MOD_PileCapResults.SoilmeshResults)
         Public UserPerimeter As New SurfaceLineModule.SurfaceLine
         Public MyAreaLoads As New List(Of MOD_AreaLoad.AreaLoad)

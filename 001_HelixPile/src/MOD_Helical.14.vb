@@ -672,7 +672,7 @@ hell:
             L1.Vy *= F
         End Sub
 
-        Public Sub PassBeamCheckOptions(ByRef BM_Check As Beam_Check, ByRef MyN As Integer, ByRef DS As DesignSection)
+        Public Sub PassBeamCheckOptions(ByRef BM_Check As SteelBeamXml.BeamCheckData, ByRef MyN As Integer, ByRef DS As DesignSection)
             ' The 0.001 floor keeps the checked length positive when Lunbraced is 0, for example
             ' when no surface intersection was found and LuV is unused.
             BM_Check.Ltotal = Math.Max(Me.Lunbraced(MyN), 0.001)

@@ -237,8 +237,8 @@ L0:
         Public PlateShape As Integer = 0
         Public HasExternalRC As Boolean = False
         Public RC As New ConcreteSection(1)
-        Public DetailedSection As New ConcreteDetailedSection
-        Public DetailedSectionYY As New ConcreteDetailedSection
+        Public DetailedSection As New SectionAnalysis.SectionState
+        Public DetailedSectionYY As New SectionAnalysis.SectionState
         Public HasFins As Boolean
         Public MyFin As New PileFinArrangement
         Public Sub New()

@@ -319,7 +319,7 @@ err1:
         ''' gives a square of side Dp rotated by THETArad.
         ''' </summary>
         Public Function ReturnCoordinatePath(ByRef offSetX As Double, ByRef offsetY As Double, ByRef convDX As Double, ByRef THETArad As Double) _
-            As List(Of Node3D)
+            As List(Of SlabReinforcement.SlabPoint)
             Dim Rp, L As Double
             Dim ExternalPipePath As New List(Of Node3D)
             If HasExternalPipe = True Then

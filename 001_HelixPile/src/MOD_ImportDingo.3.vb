@@ -480,7 +480,7 @@ Partial Module MOD_ImportDingo
         ''' + A = 0. For example, B = 30, H = 30 and A = 88 give a = 90, discriminant 7396 and tf =
         ''' 1. The smaller positive root is preferred.
         ''' </summary>
-        Public Shared Function GetFlangeThickness(ByVal bm As SteelBeam) As Double
+        Public Shared Function GetFlangeThickness(ByVal bm As SteelBeamXml.SteelBeamSection) As Double
             Dim B As Double = bm.bf
             Dim H As Double = bm.D
             Dim RealArea As Double = bm.A
@@ -507,7 +507,7 @@ Partial Module MOD_ImportDingo
         ''' longitude. Address, city and country are copied from MyI, so project info should be
         ''' filled first.
         ''' </summary>
-        Public Sub ImportLocationSiteToMapRef(ByRef d As DingoFile, ByRef m As MapReference, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
+        Public Sub ImportLocationSiteToMapRef(ByRef d As DingoFile, ByRef m As MapDataHelpers.MapData, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             For Each loc In d.Locations
                 Dim easting As Double
                 Dim northing As Double

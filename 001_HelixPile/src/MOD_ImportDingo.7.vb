@@ -431,7 +431,7 @@ Partial Module MOD_ImportDingo
             End Try
         End Sub
 
-        Public Function ParseTriaxialTestDataFromDingo(ByVal dingoTriaxialResults As List(Of DingoTriaxialTest), ByRef d As DingoFile) As List(Of SuProfile)
+        Public Function ParseTriaxialTestDataFromDingo(ByVal dingoTriaxialResults As List(Of DingoTriaxialTest), ByRef d As DingoFile) As List(Of ProfileStore.Profile)
             Dim LocationsReference As Double = 0
             If d.ProjectInfo IsNot Nothing Then
                 If d.ProjectInfo.Reference IsNot Nothing Then

@@ -4,7 +4,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Steps run in order: closest assignment with a distance, then manual boring, then manual CPT,
     ''' then nearest by coordinates. Any exception falls back to the default assignment.
     ''' </summary>
-    Private Function FindBestExplorationsForFoundation(ByVal connection As IDbConnection, ByVal borings As List(Of Boring), ByVal cptLogs As List(Of CPTlog), foundation As FHWAFoundation, ByRef iDS As Integer, ByRef retriever As FHWADataRetriever) As FHWAExplorationAssignment
+    Private Function FindBestExplorationsForFoundation(ByVal connection As IDbConnection, ByVal borings As List(Of Boring), ByVal cptLogs As List(Of CptAnalysis.CptSounding), foundation As FHWAFoundation, ByRef iDS As Integer, ByRef retriever As FHWADataRetriever) As FHWAExplorationAssignment
 
         Try
             ' Use the distance table relationships from the database
@@ -79,7 +79,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Match assignment to actual logs and return appropriate index for DS.BoringIndex
     ''' CPT logs are added to borings list, so we return adjusted index for boring assignment
     ''' </summary>
-    Private Function MatchAssignmentToLogs(assignment As FHWAExplorationAssignment, borings As List(Of Boring), cptLogs As List(Of CPTlog), ByRef iDS As Integer) As FHWAExplorationAssignment
+    Private Function MatchAssignmentToLogs(assignment As FHWAExplorationAssignment, borings As List(Of Boring), cptLogs As List(Of CptAnalysis.CptSounding), ByRef iDS As Integer) As FHWAExplorationAssignment
 
         ' Find matching boring if it's a boring assignment
         ' Note: borings list should already include both actual borings AND CPT-converted borings
@@ -108,7 +108,7 @@ Partial Module MOD_ImportFHWAdatabase
         Return assignment
     End Function
 
-    Private Function FindNearestExplorationByCoordinates(ByVal borings As List(Of Boring), ByVal cptLogs As List(Of CPTlog), foundation As FHWAFoundation, ByRef iDS As Integer) As FHWAExplorationAssignment
+    Private Function FindNearestExplorationByCoordinates(ByVal borings As List(Of Boring), ByVal cptLogs As List(Of CptAnalysis.CptSounding), foundation As FHWAFoundation, ByRef iDS As Integer) As FHWAExplorationAssignment
         Dim result As New FHWAExplorationAssignment()
 
         ' If we have foundation coordinates, find the nearest boring by calculating distance
@@ -161,7 +161,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' iDS is ignored here. The last real boring is taken, and the first CPT log is used only when
     ''' no real boring exists.
     ''' </summary>
-    Private Function CreateDefaultAssignment(ByVal borings As List(Of Boring), ByVal cptLogs As List(Of CPTlog), iDS As Integer) As FHWAExplorationAssignment
+    Private Function CreateDefaultAssignment(ByVal borings As List(Of Boring), ByVal cptLogs As List(Of CptAnalysis.CptSounding), iDS As Integer) As FHWAExplorationAssignment
         Dim result As New FHWAExplorationAssignment()
 
         ' Default to hybrid strategy: prefer boring if available
@@ -183,7 +183,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' </summary>
     Private Function AssignExplorationToFoundation(ByVal connection As IDbConnection, ByRef ds As DesignSection,
                                               ByVal foundation As FHWAFoundation, ByVal borings As List(Of Boring),
-                                              ByVal cptLogs As List(Of CPTlog), ByRef iDS As Integer, ByRef retriever As FHWADataRetriever) As Integer
+                                              ByVal cptLogs As List(Of CptAnalysis.CptSounding), ByRef iDS As Integer, ByRef retriever As FHWADataRetriever) As Integer
 
         ' Use the distance table assignments
         Dim assignment = FindBestExplorationsForFoundation(connection, borings, cptLogs, foundation, iDS, retriever)
@@ -451,7 +451,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' Each key is optional, and a missing or unconvertible key leaves the current beam value
     ''' unchanged. Errors are only logged, so the beam may be left partly set.
     ''' </summary>
-    Private Sub SetHPilePropertiesFromFHWAFixed(ByRef myBeam As SteelBeam, ByVal sectionProps As Dictionary(Of String, Object))
+    Private Sub SetHPilePropertiesFromFHWAFixed(ByRef myBeam As SteelBeamXml.SteelBeamSection, ByVal sectionProps As Dictionary(Of String, Object))
         Try
             ' Convert dimensions from FHWA units
             If sectionProps.ContainsKey("DepthSection") Then

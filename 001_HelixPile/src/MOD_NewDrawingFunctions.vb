@@ -591,7 +591,7 @@ Module MOD_NewDrawingFunctions
     ''' <summary>
     ''' Tests a single combination. It returns 1 on a hit, not 0, and -1 otherwise.
     ''' </summary>
-    Public Function DetectLoadGroupTrapPixel(ByRef MySP As BasicLoadTrap, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
+    Public Function DetectLoadGroupTrapPixel(ByRef MySP As Loads.StagedLoad, ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
         Dim SelPileIndex As Integer = -1
         Try
             Dim CurentState(0) As Boolean

@@ -13,8 +13,8 @@ Module MOD_NonHelicalSectionsold
 	Public Class NonHelicalSec
 		Public IsConcrete As Boolean
 		Public CSEC As ConcreteSection
-		Public MyDET As ConcreteDetailedSection
-		Public MyBM As SteelBeam
+		Public MyDET As SectionAnalysis.SectionState
+		Public MyBM As SteelBeamXml.SteelBeamSection
 		Public GenRotation As Double
 	End Class
 

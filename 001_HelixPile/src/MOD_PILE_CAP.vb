@@ -37,7 +37,7 @@ Module MOD_PILE_CAP
         Public Z As Double
         Public X As Double
         Public Y As Double
-        Public CAP_LOAD As MOD_LoadGroup.LoadGroup
+        Public CAP_LOAD As Loads.LoadGroup
         Public MyPiles() As MOD_Helical.Helical_Pile
     End Class
 End Module

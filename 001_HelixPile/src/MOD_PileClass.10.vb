@@ -294,7 +294,7 @@ Partial Module MOD_PileClass
         ''' so that Ymax maps to Yo, because screen Y grows downward. For example, Xo = 50, Xmin =
         ''' 0, ScaleX = 10 and X = 2 give 70.
         ''' </summary>
-        Shared Function GenerateGraphicsPathFromNode3D(ByRef v As List(Of Node3D), ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings) As System.Drawing.Drawing2D.GraphicsPath
+        Shared Function GenerateGraphicsPathFromNode3D(ByRef v As List(Of SlabReinforcement.SlabPoint), ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings) As System.Drawing.Drawing2D.GraphicsPath
             Dim P As New System.Drawing.Drawing2D.GraphicsPath
             Dim Points(v.Count - 1) As Point
             Dim count As Integer

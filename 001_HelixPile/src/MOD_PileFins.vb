@@ -43,7 +43,7 @@ Module MOD_PileFins
         ''' </summary>
         Public Bf As Double = 0 'applicable only to SECTION_TYPE <> SECTION_PLATE
         'list of 3d points (X= fin dim, Z = depth from top, Y = 0)
-        Public PT As New List(Of Node3D)
+        Public PT As New List(Of SlabReinforcement.SlabPoint)
         ''' <summary>
         ''' Each item is cloned with its TAG, so arrangements that refer to the originals still
         ''' resolve against the copies.
@@ -388,7 +388,7 @@ Module MOD_PileFins
         ''' origin for pile inclination, and only then moved to PileX, PileZ, so the rotation pivots
         ''' on the pile head.
         ''' </summary>
-        Function GenerateDrawNodesPileNH(ByRef PileNodes As List(Of Node3D), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodesPileNH(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
             Dim NodesFIN As List(Of Node3D)
             NodesFIN = GenerateDrawNodePositionsNHfull(PileNodes, MyI, LSTART, LOCAL_PILE_ROT_RAD)
@@ -424,7 +424,7 @@ Module MOD_PileFins
         ''' Builds the fin outline in local pile coordinates: X across the fin and Y along the pile.
         ''' Returns Nothing for a user profile with fewer than two points.
         ''' </summary>
-        Function GenerateDrawNodePositionsNHfull(ByRef PileNodes As List(Of Node3D), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodePositionsNHfull(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
             Dim NodesFIN As New List(Of Node3D)
             Select Case PROFILE_TYPE
@@ -509,7 +509,7 @@ Module MOD_PileFins
         ''' two points for a rectangle, or the user points without closing to the axis. The result
         ''' is an open line.
         ''' </summary>
-        Function GenerateDrawNodePositionsNHEndPlate(ByRef PileNodes As List(Of Node3D), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodePositionsNHEndPlate(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
             Dim NodesFIN As New List(Of Node3D)
             Select Case PROFILE_TYPE
@@ -583,7 +583,7 @@ Module MOD_PileFins
         ''' order: squeeze X by the cosine of the rotation, rotate for pile inclination, widen into
         ''' a band, and shift to PileX, PileZ last.
         ''' </summary>
-        Function GenerateDrawNodesPileTFlangeExact(ByRef PileNodes As List(Of Node3D), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyF As PileFinConfiguration, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodesPileTFlangeExact(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyF As PileFinConfiguration, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
             Dim NodesFIN As List(Of Node3D)
             'for tflanges the origin should be at pile wall and in a direct coord system (positive = Down)
@@ -651,7 +651,7 @@ Module MOD_PileFins
         ''' Flange variant: a rectangle Bf wide centred on X = 0, or the user points as given. An
         ''' empty PT gives an empty list, not Nothing.
         ''' </summary>
-        Function GenerateDrawNodePositionsNHfullFlange(ByRef PileNodes As List(Of Node3D), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodePositionsNHfullFlange(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
             Dim NodesFIN As New List(Of Node3D)
             Select Case PROFILE_TYPE
@@ -725,7 +725,7 @@ Module MOD_PileFins
         ''' Uses the same transform order as GenerateDrawNodesPileNH: squeeze X, rotate for
         ''' inclination, then translate.
         ''' </summary>
-        Function GenerateDrawNodePositionsHelicalFull(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ANGLE_PILE_VRAD As Double, ByRef PILEZ As Double, ByRef PILEX As Double, ByRef LSTART As Double, ByRef DMAIN As Double, ByVal FIN_ROTATION_RAD As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodePositionsHelicalFull(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ANGLE_PILE_VRAD As Double, ByRef PILEZ As Double, ByRef PILEX As Double, ByRef LSTART As Double, ByRef DMAIN As Double, ByVal FIN_ROTATION_RAD As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
             Dim NodesFIN As List(Of Node3D)
             NodesFIN = GenerateDrawNodePositionsHelical(LEXT, Dext, MyI, LSTART, DMAIN)
@@ -758,7 +758,7 @@ Module MOD_PileFins
         ''' Builds the helical plate outline with Y already negative downward and shifted by LSTART,
         ''' so no later flip is needed.
         ''' </summary>
-        Function GenerateDrawNodePositionsHelical(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, ByRef Dmain As Double) As List(Of Node3D)
+        Function GenerateDrawNodePositionsHelical(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, ByRef Dmain As Double) As List(Of SlabReinforcement.SlabPoint)
             Dim NodesFIN As New List(Of Node3D)
 
             Select Case PROFILE_TYPE

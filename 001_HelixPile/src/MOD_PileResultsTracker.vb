@@ -22,21 +22,21 @@ Module MOD_PileResultsTracker
     End Sub
 
     Public Class PileResultsTracker
-        Public Torque As New TrackGraph("Installation Torque")
-        Public M As New TrackGraph("Moment")
-        Public V As New TrackGraph("Shear")
-        Public P As New TrackGraph("Axial load")
-        Public DX As New TrackGraph("Lateral displacement")
-        Public SH As New TrackGraph("Lateral soil reaction")
-        Public u As New TrackGraph("Water pressure")
-        Public tF As New TrackGraph("Shear resistance")
-        Public DY As New TrackGraph("Settlement")
+        Public Torque As New GraphRenderers.GraphSeries("Installation Torque")
+        Public M As New GraphRenderers.GraphSeries("Moment")
+        Public V As New GraphRenderers.GraphSeries("Shear")
+        Public P As New GraphRenderers.GraphSeries("Axial load")
+        Public DX As New GraphRenderers.GraphSeries("Lateral displacement")
+        Public SH As New GraphRenderers.GraphSeries("Lateral soil reaction")
+        Public u As New GraphRenderers.GraphSeries("Water pressure")
+        Public tF As New GraphRenderers.GraphSeries("Shear resistance")
+        Public DY As New GraphRenderers.GraphSeries("Settlement")
 
-        Public GEOALL As New TrackGraph("Allowable geotechnical capacity")
-        Public GEOULT As New TrackGraph("Ultimate geotechnical capacity")
-        Public tF_shaft As New TrackGraph("Shaft side shear")
+        Public GEOALL As New GraphRenderers.GraphSeries("Allowable geotechnical capacity")
+        Public GEOULT As New GraphRenderers.GraphSeries("Ultimate geotechnical capacity")
+        Public tF_shaft As New GraphRenderers.GraphSeries("Shaft side shear")
 
-        Public uWave As New TrackGraph("Wave load")
+        Public uWave As New GraphRenderers.GraphSeries("Wave load")
 
         Public Sub New()
             M = New TrackGraph("Moment")

@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' fills pore pressure, effective and total vertical stress, soil, OCR, friction, cohesion
         ''' and bond at each point.
         ''' </summary>
-        Public Sub SetStressPointBasicProperties(ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring, ByVal nF As Integer,
+        Public Sub SetStressPointBasicProperties(ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer,
                                            ByRef MyU As Integer,
                                            ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
                                            ByRef UseSoilBonds As Boolean,
@@ -187,7 +187,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' material 1, c is replaced and fr set to 0 by the method chosen in
         ''' HA.DrilledPile_MethodSideRock.
         ''' </summary>
-        Public Sub DrilledPile_AdjustSideForBonds(ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring, ByVal nF As Integer,
+        Public Sub DrilledPile_AdjustSideForBonds(ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer,
                                            ByRef MyU As Integer,
                                            ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
                                            ByRef UseSoilBonds As Boolean,
@@ -375,7 +375,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Needs SVeff, SL, OCR, N60 and N60_NotDepthCorrected filled first. SHeff is SVeff times
         ''' KhLat, for example 70 × 0.8 = 56.
         ''' </summary>
-        Public Sub SetStressPointSHeffect(ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring,
+        Public Sub SetStressPointSHeffect(ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring,
                                     ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
                                     ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                     ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal ishelical As Boolean, ByRef SPTindex As Integer, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef DCPindex As Integer)

@@ -118,7 +118,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Picks the CPT shaft method by MyMethodSide (1 to 7). Any other value leaves STRP
         ''' unchanged.
         ''' </summary>
-        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef MyMethodSide As Integer, ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CPTlog, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef IsPlugged As Boolean, Optional IsInnerSkinFriction As Boolean = False, Optional IsServiceValue As Boolean = False)
+        Public Sub AdjustStressPointDesignShearFromCPTlog(ByRef MyMethodSide As Integer, ByVal MyN1 As Integer, ByRef DS As DesignSection, ByRef MyCPT As CptAnalysis.CptSounding, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef STRP As StressPoint, ByRef PercentP As Double, ByRef HP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef IsPlugged As Boolean, Optional IsInnerSkinFriction As Boolean = False, Optional IsServiceValue As Boolean = False)
             Select Case MyMethodSide
                 Case 1
                     Call AdjustStressDesignShearCPT_LPCmethod(MyN1, DS, MyCPT, tempUserCode, STRP) 'modify design Shear for soil E,c with CPT

@@ -16,7 +16,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                      ByRef DS1 As DesignSection,
                                                      ByRef UseCustomLineMode As Boolean,
                                                      ByRef SP As Helical_Pile,
-                                                     ByRef CPTrec As CPTlog,
+                                                     ByRef CPTrec As CptAnalysis.CptSounding,
                                                      ByRef Q1T As Double,
                                                      ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                      ByRef MyDES As String,

@@ -127,7 +127,7 @@ Partial Module MOD_PileSettlementAnalysis
                                  Math.Round(p.CAPGEOULT_TENS(MyN), Project3D.GeneralInfo.RoundF),
                                  Project3D.GeneralInfo.UnitF)
         End Sub
-        Public Sub GetCPT_EslamiFellenius_DepthAboveAndBelowTip(ByRef CPTrec As CPTlog, ByRef P As HelicPlateResults, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyDepth As Double, ByRef MyDepthAbove As Double, ByRef MyDepthBelow As Double, ByRef HP As Helical_Pile)
+        Public Sub GetCPT_EslamiFellenius_DepthAboveAndBelowTip(ByRef CPTrec As CptAnalysis.CptSounding, ByRef P As HelicPlateResults, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyDepth As Double, ByRef MyDepthAbove As Double, ByRef MyDepthBelow As Double, ByRef HP As Helical_Pile)
             Dim D As Double = P.D * MyI.ConvDX
             Dim FACTOR As Double = 8
 
@@ -158,7 +158,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' 30 with factors 0.6 and 0.4 give (6+12)/40 = 0.45. If all weights are zero, the outputs
         ''' keep their incoming values.
         ''' </summary>
-        Public Sub ReturnEquivalentPhi_AASHTOtype(ByRef PHIcomp As Double, ByRef PHItens As Double, ByRef STRP As StressPoint, ByRef PR As Pile_ResistaceFactorsAASHTO, ByRef AASHTO_PILETYPE As Integer, ByRef SideShearMethod1 As Integer)
+        Public Sub ReturnEquivalentPhi_AASHTOtype(ByRef PHIcomp As Double, ByRef PHItens As Double, ByRef STRP As StressPoint, ByRef PR As SoilCodeDefaults.PileResistanceFactor, ByRef AASHTO_PILETYPE As Integer, ByRef SideShearMethod1 As Integer)
 
             Dim num As Double, denom As Double, denom_tens As Double
             Dim i As Integer
@@ -174,7 +174,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
         End Sub
-        Public Sub ReturnEquivalentPhi_AASHTOtype(ByRef PHIcomp As Double, ByRef PHItens As Double, ByRef STRP As StressPoint, ByRef PR As Pile_ResistaceFactorsAASHTO, ByRef AASHTO_PILETYPE As Integer, ByRef SideShearMethod1 As Integer, ByRef Llimit As Double)
+        Public Sub ReturnEquivalentPhi_AASHTOtype(ByRef PHIcomp As Double, ByRef PHItens As Double, ByRef STRP As StressPoint, ByRef PR As SoilCodeDefaults.PileResistanceFactor, ByRef AASHTO_PILETYPE As Integer, ByRef SideShearMethod1 As Integer, ByRef Llimit As Double)
 
             Dim num As Double, denom As Double, denom_tens As Double
             Dim i As Integer

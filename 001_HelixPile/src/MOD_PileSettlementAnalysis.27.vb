@@ -170,7 +170,7 @@ Partial Module MOD_PileSettlementAnalysis
             PY.P(1) = 1.0E-12
         End Sub
         Public Sub SetPileAxialPYspringsForOpenSees(ByRef iST As Integer,
-                                               ByRef MyLD As MOD_LoadGroup.LoadGroup,
+                                               ByRef MyLD As Loads.LoadGroup,
                                                ByRef DS1 As MOD_DesignSection.DesignSection,
                                                ByRef HP As Helical_Pile,
                                                ByRef HA As Helical_Analysis_Settings,

@@ -2,7 +2,7 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
 
-        Public Sub CheckStressPointForConcreteSection(ByRef MyN As Integer, ByRef BML As BeamLoadFunctions.BeamLoad, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iSTRP As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef csec As SectionModule.ConcreteSection, ByRef DSEC As MOD_ConcreteDetailSection.ConcreteDetailedSection, ByRef DSECYY As MOD_ConcreteDetailSection.ConcreteDetailedSection, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConc As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub CheckStressPointForConcreteSection(ByRef MyN As Integer, ByRef BML As BeamLoadFunctions.BeamLoad, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iSTRP As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef csec As SectionModule.ConcreteSection, ByRef DSEC As SectionAnalysis.SectionState, ByRef DSECYY As SectionAnalysis.SectionState, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConc As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
             Dim LF As Double = 1
             Dim CC() As MOD_Concrete.Concrete_Check
             Dim CCYY() As MOD_Concrete.Concrete_Check
@@ -141,7 +141,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' The outer pipe is included only when the anchor has one and the pile's Lexternal is
         ''' positive. Concrete fill is added whenever the outer wall survives corrosion.
         ''' </summary>
-        Public Sub PassToSteelBeam(ByRef B As MOD_SteelBeams.SteelBeam, ByRef H As MOD_Helical.Helical_Anchor, ByRef MyN As Integer, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef SP As MOD_Helical.Helical_Pile)
+        Public Sub PassToSteelBeam(ByRef B As SteelBeamXml.SteelBeamSection, ByRef H As MOD_Helical.Helical_Anchor, ByRef MyN As Integer, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef SP As MOD_Helical.Helical_Pile)
             B.Type = MOD_SteelBeams.SteelBeamType.PIPE_SECTION
             B.D = H.Dp
             ' The base modulus is in English units and is scaled by the unit conversion ratio for
@@ -268,7 +268,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' SEC_TYP 1 and 2 mean concrete only, 3 means outer pipe only, and 4 means both. 0 and any
         ''' other value mean neither.
         ''' </summary>
-        Public Sub PassToSteelBeam(ByRef B As MOD_SteelBeams.SteelBeam, ByRef H As MOD_Helical.Helical_Anchor, ByRef MyN As Integer, ByRef SEC_TYP As Integer, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub PassToSteelBeam(ByRef B As SteelBeamXml.SteelBeamSection, ByRef H As MOD_Helical.Helical_Anchor, ByRef MyN As Integer, ByRef SEC_TYP As Integer, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
             Dim OptHasExternalPipe As Boolean
             Dim OptConsiderInternalConcrete As Boolean
             Select Case SEC_TYP
@@ -287,7 +287,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub PassToSteelBeam(ByRef B As MOD_SteelBeams.SteelBeam, ByRef H As MOD_Helical.Helical_Anchor, ByRef MyN As Integer, ByVal OptHasExternalPipe As Boolean, ByVal OptConsiderConcrete As Boolean, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub PassToSteelBeam(ByRef B As SteelBeamXml.SteelBeamSection, ByRef H As MOD_Helical.Helical_Anchor, ByRef MyN As Integer, ByVal OptHasExternalPipe As Boolean, ByVal OptConsiderConcrete As Boolean, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
 
             'Αυτή η επιλογή είναι καθαρα για τον έλεγχο αξονικών φορτίσεων και όχι γενικά!
             'Τα ακροφύσια δεν χρειάζεται να περαστούν εδώ! Θα περαστούν μέσα.
@@ -411,7 +411,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
         'Sub for creating new beam cross sectional properties from a specific pipe dimensions
-        Public Sub CalculatePipePropertiesFromDimensions(ByRef B As MOD_SteelBeams.SteelBeam, ByRef Dp As Double, ByRef Tp As Double)
+        Public Sub CalculatePipePropertiesFromDimensions(ByRef B As SteelBeamXml.SteelBeamSection, ByRef Dp As Double, ByRef Tp As Double)
 
             B.D = Dp
             B.tP = Tp
@@ -435,7 +435,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
         'δημιουργει ενα loading beam και να το περαστει στην buckling ROUTINE.
-        Public Sub PassLoadToBeamLoad(ByRef L1 As MOD_LoadGroup.LoadGroup, ByRef L2 As BeamLoadFunctions.BeamLoad, ByRef MyN As Integer, ByRef OptTension As Boolean)
+        Public Sub PassLoadToBeamLoad(ByRef L1 As Loads.LoadGroup, ByRef L2 As BeamLoadFunctions.BeamLoad, ByRef MyN As Integer, ByRef OptTension As Boolean)
             ' Only P and Mx are written; every other field of L2 keeps whatever it held.
             If OptTension = False Then
                 L2.P = L1.TotalLoadZcomp(MyN)  'ΔΕΝ ΜΠΑΙΝΕΙ ΚΑΝΟΥΜΕΝΗ ΘΕΤΙΚΗ - 
@@ -460,7 +460,7 @@ Partial Module MOD_PileSettlementAnalysis
             L1.Vy *= F
         End Sub
 
-        Public Sub PassBeamCheckOptions(ByRef BM_Check As MOD_SteelBeams.Beam_Check, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
+        Public Sub PassBeamCheckOptions(ByRef BM_Check As SteelBeamXml.BeamCheckData, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
 
             BM_Check.Ltotal = RES.Lunbraced(MyN)
             ' The length is floored at 0.01 so a zero unbraced length never reaches the buckling
@@ -483,7 +483,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
         Public Sub CheckMechanicalStrength(ByRef SP As MOD_Helical.Helical_Pile, ByRef HA As MOD_Helical.Helical_Anchor, ByRef MyN As Integer,
-                                           ByRef DS As MOD_DesignSection.DesignSection, ByRef SC As MOD_SteelCodes.Steel_Code,
+                                           ByRef DS As MOD_DesignSection.DesignSection, ByRef SC As SteelCodes.SteelCode,
                                            ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HAA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
             'Calculae mechanical connection strength with safety factor 
             If Not (RES.Fx(MyN) >= 0) AndAlso HA.HasMechanicalConnection Then
@@ -514,7 +514,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Function AxialCapacityUltStructuralCodes(ByRef SP As MOD_Helical.Helical_Pile, ByRef NH As Object, ByRef LoadType As Integer, ByRef C As ConcreteCodeDefaults.ConcreteCode, ByRef S As MOD_SteelCodes.Steel_Code, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef TD As MOD_TimberDesign.TimberDesignCode, ByRef OptUseFS As Boolean, ByRef FS As Double, Optional isnonprismatic As Boolean = False, Optional previoussectionid As Integer = 0, Optional percentage As Single = 0) As Double
+        Public Function AxialCapacityUltStructuralCodes(ByRef SP As MOD_Helical.Helical_Pile, ByRef NH As Object, ByRef LoadType As Integer, ByRef C As ConcreteCodeDefaults.ConcreteCode, ByRef S As SteelCodes.SteelCode, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef TD As MOD_TimberDesign.TimberDesignCode, ByRef OptUseFS As Boolean, ByRef FS As Double, Optional isnonprismatic As Boolean = False, Optional previoussectionid As Integer = 0, Optional percentage As Single = 0) As Double
 
             Dim Pst As Double
             Dim ST As MOD_SteelBeams.SteelBeam

@@ -6,7 +6,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Sums concrete, steel section, bar and prestress terms. A negative LoadType drops the
         ''' concrete term and changes how prestress is counted.
         ''' </summary>
-        Public Function AxialCapacityUltCSECWithPileSTRcode(ByRef SP As Helical_Pile, ByRef LoadType As Integer, ByRef C As ConcreteCode, ByRef S As Steel_Code, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef CSEC As ConcreteSection) As Double
+        Public Function AxialCapacityUltCSECWithPileSTRcode(ByRef SP As Helical_Pile, ByRef LoadType As Integer, ByRef C As ConcreteCode, ByRef S As SteelCodes.SteelCode, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef CSEC As ConcreteSection) As Double
 
             Dim Vt As Double
             Dim AgrossConc As Double

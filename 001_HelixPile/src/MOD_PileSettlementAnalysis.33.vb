@@ -288,7 +288,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Initial phase of method to calculate steel pile axial capacity - factor, area and alfa. It return Yield or Fail force
         ''' </summary>
         Public Function AxialCapacityWithPileSTRcodeSteel(ByRef SP As Helical_Pile, ByRef LoadType As Integer, ByRef C As PileResistanceSTR, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
-                                                          ByRef BM As SteelBeam, ByRef OptBeamIsInt As Boolean,
+                                                          ByRef BM As SteelBeamXml.SteelBeamSection, ByRef OptBeamIsInt As Boolean,
                                                           ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
 
             Dim Ry As Double

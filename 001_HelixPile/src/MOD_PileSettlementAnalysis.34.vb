@@ -12,7 +12,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                           ByRef LoadType As Integer,
                                                           ByRef C As PileResistanceSTR,
                                                           ByRef MyI As ProjectInfoHelper.ProjectInfo2,
-                                                          ByRef BM As SteelBeam,
+                                                          ByRef BM As SteelBeamXml.SteelBeamSection,
                                                           ByRef OptBeamIsInt As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                           A_Conc_Int As Double, A_Conc_Ext As Double, Fc As Double, ByRef IsConfinedInRockB As Boolean) As Double
 
@@ -92,7 +92,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Function AxialCapacityWithPileSTRcode_NH_ULT(ByRef SP As MOD_Helical.Helical_Pile,
                                               ByRef LoadType As Integer,
                                               ByRef C As ConcreteCodeDefaults.ConcreteCode,
-                                              ByRef S As MOD_SteelCodes.Steel_Code,
+                                              ByRef S As SteelCodes.SteelCode,
                                               ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                               ByRef TD As MOD_TimberDesign.TimberDesignCode) As Double
 
@@ -116,7 +116,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Function AxialCapacityWithPileSTRcode_NH_DES(ByRef SP As MOD_Helical.Helical_Pile,
                                               ByRef LoadType As Integer,
                                               ByRef C As ConcreteCodeDefaults.ConcreteCode,
-                                              ByRef S As MOD_SteelCodes.Steel_Code,
+                                              ByRef S As SteelCodes.SteelCode,
                                               ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                               ByRef TD As MOD_TimberDesign.TimberDesignCode,
                                               ByRef OptUseFS As Boolean, ByRef FS As Double) As Double

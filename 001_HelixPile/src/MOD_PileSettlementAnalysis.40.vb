@@ -24,7 +24,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                  ByRef bentid As NodeLORNETIA, ByRef LatAnalysisType As Integer, OptRecalcCap As Boolean,
                                                  ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As List(Of MOD_Footings.FootingPile),
                                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
-                                                 ByRef MyAxLoads As List(Of MOD_LoadGroup.LoadGroup),
+                                                 ByRef MyAxLoads As List(Of Loads.LoadGroup),
                                                  ByRef MyLoadsTrap As List(Of MOD_DesignSection.TrapLoadGroup),
                                                  ByRef Pred() As MOD_PYred.PYred, ByRef PRedAxial() As MOD_PYred.PYred, ByRef PRedAxialBearing() As MOD_PYred.PYred,
                                                  ByRef Predxx() As MOD_PYred.PYred, ByRef Predyy() As MOD_PYred.PYred,

@@ -382,7 +382,7 @@ myerror:
             dx = 0.1162 * Math.Log(dx) + 1
             Return (dx)
         End Function
-        Public Sub SetCriticalSummaryResults(ByRef P As MOD_PileCapResults.PileCapCriticalResults, ByRef RL As List(Of PileCapMeshResults))
+        Public Sub SetCriticalSummaryResults(ByRef P As MOD_PileCapResults.PileCapCriticalResults, ByRef RL As List(Of DeformationPlotHelpers.DeformationPlot))
             ' ByRef means the caller's variable is replaced by this new instance. Every Max and
             ' Min starts from that instance's initial field values. An empty list leaves those
             ' values as they are.

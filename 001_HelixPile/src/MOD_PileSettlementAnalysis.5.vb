@@ -42,7 +42,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
         End Function
         '---------------------------------------------------------------
-        Sub CalculateSupportCapacityDepthAnalysis(ByRef tempSoils As List(Of MODsoils.Soil), ByRef SP As MOD_Helical.Helical_Pile, ByRef DepthMax As Double, ByRef DSTEP As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef DS1 As MOD_DesignSection.DesignSection, ByRef MyAxLoads As MOD_LoadGroup.LoadGroup, ByRef OptionLimitSVEtoTopOfPile As Boolean, ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup, OptIncludeExternalRC As Boolean)
+        Sub CalculateSupportCapacityDepthAnalysis(ByRef tempSoils As List(Of MODsoils.Soil), ByRef SP As MOD_Helical.Helical_Pile, ByRef DepthMax As Double, ByRef DSTEP As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef DS1 As MOD_DesignSection.DesignSection, ByRef MyAxLoads As Loads.LoadGroup, ByRef OptionLimitSVEtoTopOfPile As Boolean, ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup, OptIncludeExternalRC As Boolean)
             'we run depth analysis: z=SP.lfree, z+DS, z+2*DS = Depthmax
             'final depth will be DepthMax to count for all plates (if DS>0)
             Dim imx As Integer

@@ -9,7 +9,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         ''' <param name="DepthMax">This is the depth at which the calculation will be stopped by the program.</param>
         Public Sub CalculateSupportCapacityDepthAnalysisNH(ByRef tempSoils As List(Of MODsoils.Soil), ByRef SP As MOD_Helical.Helical_Pile, ByRef DepthMax As Double, ByRef DSTEP As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), _
-   ByRef DS1 As MOD_DesignSection.DesignSection, ByRef MyAxLoads As MOD_LoadGroup.LoadGroup, ByRef OptionLimitSVEtopOfPile As Boolean, ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup)
+   ByRef DS1 As MOD_DesignSection.DesignSection, ByRef MyAxLoads As Loads.LoadGroup, ByRef OptionLimitSVEtopOfPile As Boolean, ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup)
 
             Dim nmax As Integer = RES.IsActive.GetUpperBound(0)
             ' This is a snapshot of the untrimmed sections. Every trim starts from this list
@@ -286,7 +286,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' 2-4, 4-5; with L1+L2 = 12 the last becomes 4-12. L1 and L2 arrive as Single, so the new
         ''' ends carry single precision.
         ''' </summary>
-        Public Sub TrimPileToL2(ByRef originalLi As List(Of MOD_SettlementAnalysis.Lsection), ByRef pile As MOD_Helical.Helical_Pile, ByVal L1 As Single, ByVal L2 As Single)
+        Public Sub TrimPileToL2(ByRef originalLi As List(Of Lsection), ByRef pile As MOD_Helical.Helical_Pile, ByVal L1 As Single, ByVal L2 As Single)
 
             'pile is the pile which we are trimming.
 
@@ -345,7 +345,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' toe upward and the toe is moved to L1+L2. This routine also sets pile.Lfix to the final
         ''' toe depth minus L1.
         ''' </summary>
-        Public Sub TrimPileTolInverse(ByRef originalLi As List(Of MOD_SettlementAnalysis.Lsection), ByRef pile As MOD_Helical.Helical_Pile, ByVal L1 As Single, ByVal L2 As Single)
+        Public Sub TrimPileTolInverse(ByRef originalLi As List(Of Lsection), ByRef pile As MOD_Helical.Helical_Pile, ByVal L1 As Single, ByVal L2 As Single)
 
             'pile is the pile which we are trimming.
 

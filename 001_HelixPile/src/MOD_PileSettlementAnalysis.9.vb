@@ -12,7 +12,7 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
         Public Sub CalculateStressPointDesignShearNH _
-        (ByRef P3 As Project3D_Deep, ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring, ByVal nF As Integer,
+        (ByRef P3 As Project3D_Deep, ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer,
          ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
          ByRef DS As DesignSection, ByRef UseSoilBonds As Boolean,
          ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,

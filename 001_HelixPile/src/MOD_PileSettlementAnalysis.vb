@@ -40,8 +40,8 @@ Partial Module MOD_PileSettlementAnalysis
                            ByRef SP As MOD_Helical.Helical_Pile,
                            ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
                            ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
-                           ByRef MyB As MOD_BoringClass.Boring,
-                           ByRef MyAxLoads As MOD_LoadGroup.LoadGroup,
+                           ByRef MyB As BoringHelpers.Boring,
+                           ByRef MyAxLoads As Loads.LoadGroup,
                            ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
                            ByVal OptionLimitSVEtoTopOfPile As Boolean,
                            Optional ByVal Preduction As List(Of Double) = Nothing,
@@ -252,7 +252,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub FEMprerequisitesSingle(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
-                                 ByRef MyB As MOD_BoringClass.Boring, ByRef MyAxLoads As MOD_LoadGroup.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
+                                 ByRef MyB As BoringHelpers.Boring, ByRef MyAxLoads As Loads.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
                                  ByVal OptionLimitSVEtoTopOfPile As Boolean, Optional ByVal Preduction As List(Of Double) = Nothing,
                                  Optional ByVal Predxx As List(Of Double) = Nothing, Optional ByVal Predyy As List(Of Double) = Nothing, Optional ByVal PRED_AXIAL As List(Of Double) = Nothing, Optional ByVal PRED_SIDE As List(Of Double) = Nothing)
             Dim tempSoils As New List(Of MODsoils.Soil)
@@ -358,7 +358,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub FEMpostanalysisDesignSingle(ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
-                                 ByRef MyB As MOD_BoringClass.Boring, ByRef MyAxLoads As MOD_LoadGroup.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
+                                 ByRef MyB As BoringHelpers.Boring, ByRef MyAxLoads As Loads.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
                                  ByVal OptionLimitSVEtoTopOfPile As Boolean, Optional ByVal Preduction As List(Of Double) = Nothing,
                                  Optional ByVal Predxx As List(Of Double) = Nothing, Optional ByVal Predyy As List(Of Double) = Nothing, Optional ByVal PRED_AXIAL As List(Of Double) = Nothing, Optional ByVal PRED_SIDE As List(Of Double) = Nothing)
 
@@ -408,7 +408,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
         Public Sub CalculateSupportCapacities(ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_Helical.Helical_Pile, ByRef tempSoils As List(Of MODsoils.Soil),
                                               ByRef MyXL() As FormulaFormatting.FractionBuilder, ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
-                                              ByRef MyB As MOD_BoringClass.Boring, ByRef nStages As Integer, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
+                                              ByRef MyB As BoringHelpers.Boring, ByRef nStages As Integer, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
                                               ByRef OptionLimitSVEtopOfPile As Boolean, PRED_AXIAL As List(Of Double), PRED_SIDE As List(Of Double), ByRef P3 As MOD_3D_Project.Project3D_Deep,
                                               ByVal OptIncludeExternalRC As Boolean)
             'reset fdepth values

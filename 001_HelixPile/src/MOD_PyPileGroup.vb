@@ -34,7 +34,7 @@ Module MOD_PyPileGroup
                 Pypiles.Add(piles(i))
             Next
         End Sub
-        Public Sub CreateTclModel(ByVal tclSaveDir As String, ByVal tclfileName As String, ByRef ppiles As List(Of FootingPile), ByRef ist As Integer, ByRef meshresults As PileCapMeshResults, ByRef meshresultsDYN As List(Of PileCapMeshResults), ByRef slabsprings As List(Of slabSpring), ByRef OptTreatAsRaft As Boolean, ByRef FS_RES As Double, ByRef latoptions As LateralPileAnalysisAssumptions)
+        Public Sub CreateTclModel(ByVal tclSaveDir As String, ByVal tclfileName As String, ByRef ppiles As List(Of FootingPile), ByRef ist As Integer, ByRef meshresults As DeformationPlotHelpers.DeformationPlot, ByRef meshresultsDYN As List(Of DeformationPlotHelpers.DeformationPlot), ByRef slabsprings As List(Of slabSpring), ByRef OptTreatAsRaft As Boolean, ByRef FS_RES As Double, ByRef latoptions As LateralPileAnalysisAssumptions)
 
             Dim tclfile As String
             tclfile = tclSaveDir + tclfileName + ".tcl"
@@ -250,7 +250,7 @@ Module MOD_PyPileGroup
             End While
             reader.Dispose()
         End Sub
-        Public Sub CreateTclModelLORNETIA(ByRef F As Footing, ByRef foundationID As Integer, ByVal tclSaveDir As String, ByVal tclfileName As String, ByRef ppiles As List(Of FootingPile), ByRef ist As Integer, ByRef bentid As NodeLORNETIA, ByRef meshresults As PileCapMeshResults, ByRef OptTreatAsRaft As Boolean, ByRef FS_RES As Double, ByRef NodeIndex As Integer, ByRef ElementIndex As Integer, ByRef sectionIndex As Integer, ByRef materialIndex As Integer)
+        Public Sub CreateTclModelLORNETIA(ByRef F As Footing, ByRef foundationID As Integer, ByVal tclSaveDir As String, ByVal tclfileName As String, ByRef ppiles As List(Of FootingPile), ByRef ist As Integer, ByRef bentid As NodeLORNETIA, ByRef meshresults As DeformationPlotHelpers.DeformationPlot, ByRef OptTreatAsRaft As Boolean, ByRef FS_RES As Double, ByRef NodeIndex As Integer, ByRef ElementIndex As Integer, ByRef sectionIndex As Integer, ByRef materialIndex As Integer)
 
             Dim tclfile As String
             tclfile = tclSaveDir + tclfileName + ".tcl"
@@ -323,7 +323,7 @@ Module MOD_PyPileGroup
 
 
         End Sub
-        Public Sub getresultsLORNETIA(ByRef foundation As Footing, ByVal tclSaveDir As String, ByRef ppiles As List(Of FootingPile), ByRef ist As Integer, ByRef meshresults As PileCapMeshResults, ByRef OptTreatAsRaft As Boolean)
+        Public Sub getresultsLORNETIA(ByRef foundation As Footing, ByVal tclSaveDir As String, ByRef ppiles As List(Of FootingPile), ByRef ist As Integer, ByRef meshresults As DeformationPlotHelpers.DeformationPlot, ByRef OptTreatAsRaft As Boolean)
 
 
             analysisResultsPilegroupSLab(meshresults, tclSaveDir, OptTreatAsRaft, False, foundation.id)
@@ -338,7 +338,7 @@ Module MOD_PyPileGroup
 
         End Sub
 
-        Public Sub analysisResultsPilegroupSLab(ByRef meshresults As PileCapMeshResults, ByVal tclSaveDir As String, ByRef OptTreatAsRaft As Boolean, ByRef ispushover As Boolean, Optional ByRef foundationid As String = "")
+        Public Sub analysisResultsPilegroupSLab(ByRef meshresults As DeformationPlotHelpers.DeformationPlot, ByVal tclSaveDir As String, ByRef OptTreatAsRaft As Boolean, ByRef ispushover As Boolean, Optional ByRef foundationid As String = "")
             Dim deb As Boolean = debugLateralAnalysis
             '***************OPENSEES STUFFS
             Dim url As String
@@ -474,7 +474,7 @@ Module MOD_PyPileGroup
 
 
         End Sub
-        Public Sub analysisResultsPilegroupSLabEigen(ByRef meshresults As PileCapMeshResults, ByRef eigenmode As Integer, ByVal tclSaveDir As String, ByRef OptTreatAsRaft As Boolean, ByRef ispushover As Boolean, Optional ByRef foundationid As String = "")
+        Public Sub analysisResultsPilegroupSLabEigen(ByRef meshresults As DeformationPlotHelpers.DeformationPlot, ByRef eigenmode As Integer, ByVal tclSaveDir As String, ByRef OptTreatAsRaft As Boolean, ByRef ispushover As Boolean, Optional ByRef foundationid As String = "")
             Dim deb As Boolean = debugLateralAnalysis
             '***************OPENSEES STUFFS
             Dim url As String
@@ -526,7 +526,7 @@ Module MOD_PyPileGroup
             reader.Dispose()
 
         End Sub
-        Public Sub analysisResultsPilegroupSLabDyn(ByRef meshresults As PileCapMeshResults, ByVal tclSaveDir As String, ByRef OptTreatAsRaft As Boolean, ByRef ispushover As Boolean, ByRef dynId As Integer, Optional ByRef foundationid As String = "")
+        Public Sub analysisResultsPilegroupSLabDyn(ByRef meshresults As DeformationPlotHelpers.DeformationPlot, ByVal tclSaveDir As String, ByRef OptTreatAsRaft As Boolean, ByRef ispushover As Boolean, ByRef dynId As Integer, Optional ByRef foundationid As String = "")
             Dim deb As Boolean = True
             '***************OPENSEES STUFFS
             Dim url As String

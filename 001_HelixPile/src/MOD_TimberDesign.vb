@@ -278,7 +278,7 @@ Module MOD_TimberDesign
             'Axially Loaded Tension Members
             Return Asection * Ft * MyI.ConvFY
         End Function
-        Public Sub AnalyzePost(ByRef SEC As TimberSection, ByRef MyL As BeamLoad, ByRef BC As Beam_Check, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As StructuralMaterial, ByRef TC As TimberDesignCode, ByRef IsCompMember As Boolean, ByRef IsTempMember As Boolean)
+        Public Sub AnalyzePost(ByRef SEC As TimberSection, ByRef MyL As BeamLoad, ByRef BC As SteelBeamXml.BeamCheckData, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As StructuralMaterial, ByRef TC As TimberDesignCode, ByRef IsCompMember As Boolean, ByRef IsTempMember As Boolean)
             ' WideFaceLoading is always passed as False here, so the wide-face size factors are
             ' never used from this path.
             Analyze(SEC.D, SEC.A, BC.Lx, MyL, BC, MyI, MAT, TC, SEC.b, SEC.SectionType, BC.Ly, IsCompMember, IsTempMember, False, SEC.GradeType, SEC.WoodType)
@@ -310,7 +310,7 @@ Module MOD_TimberDesign
         ''' capacities into BC. The strength steps are repeated in ReturnFb and must stay in step
         ''' with it.
         ''' </summary>
-        Public Sub Analyze(ByRef d As Double, ByRef Asection As Double, ByRef LeX As Double, ByRef MyL As BeamLoad, ByRef BC As Beam_Check, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As StructuralMaterial, ByRef TC As TimberDesignCode, ByRef b As Double, ByRef SectionType As Integer, ByRef LeY As Double, ByVal IsCompressionMember As Boolean, ByVal IsTempMember As Boolean, Optional ByVal WideFaceLoading As Boolean = False, Optional ByVal GradeType As Integer = GradeType_SelectStructural, Optional ByVal WoodType As Integer = WoodType_General)
+        Public Sub Analyze(ByRef d As Double, ByRef Asection As Double, ByRef LeX As Double, ByRef MyL As BeamLoad, ByRef BC As SteelBeamXml.BeamCheckData, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As StructuralMaterial, ByRef TC As TimberDesignCode, ByRef b As Double, ByRef SectionType As Integer, ByRef LeY As Double, ByVal IsCompressionMember As Boolean, ByVal IsTempMember As Boolean, Optional ByVal WideFaceLoading As Boolean = False, Optional ByVal GradeType As Integer = GradeType_SelectStructural, Optional ByVal WoodType As Integer = WoodType_General)
             Dim FBx As Double, Fcx As Double, Fvx As Double, Ftx As Double
             ' Each base strength is multiplied by the code factor first; MAT.Fb = 2.0 with PHI_B =
             ' 0.85 gives 1.7.
@@ -708,7 +708,7 @@ Module MOD_TimberDesign
         ''' smallest-area section whose scaled stress ratio lies in (0, 1], or the row the user
         ''' picks when OptAsk is set. A return of -1 means no candidate passed.
         ''' </summary>
-        Public Function Optimize(ByRef T1 As List(Of TimberSection), ByRef SEC As TimberSection, ByRef MyL As BeamLoad, ByRef BC As Beam_Check,
+        Public Function Optimize(ByRef T1 As List(Of TimberSection), ByRef SEC As TimberSection, ByRef MyL As BeamLoad, ByRef BC As SteelBeamXml.BeamCheckData,
             ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef TC As TimberDesignCode, ByRef FS_LL As Double, ByRef MyDescribe As String, ByVal OptAsk As Boolean, ByVal IsCompMember As Boolean, ByVal IsTempMember As Boolean, ByRef Timber() As StructuralMaterial) As Integer
             Dim lINT As Integer = T1.Count - 1
             Dim BCC(lINT) As Beam_Check

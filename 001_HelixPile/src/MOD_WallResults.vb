@@ -324,7 +324,7 @@ Module MOD_WallResults
 
         Public EI(,) As Double
 
-        Public BMSTL_Check As Beam_Check
+        Public BMSTL_Check As SteelBeamXml.BeamCheckData
         Public RT_Istem As Integer
         ''' <summary> For eatch node i bending stiffness [kN.m] </summary>
         Public WI(,) As Double

@@ -228,7 +228,7 @@ Partial Module MOD_WavePressures
         ' /// 8 = waves are classified as impact.
         ' /// DesignMethod_Blackmore = waves are classified as broken.
         ' /// -1 = PROVERBS does not have an applicable method.</returns>
-        Public Function PROVERBS_METHOD(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef FT As Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MySIDE As Integer, ByRef PTFT As List(Of Node3D)) As Integer
+        Public Function PROVERBS_METHOD(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef FT As Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MySIDE As Integer, ByRef PTFT As List(Of SlabReinforcement.SlabPoint)) As Integer
             Dim ST As Stage = DS.Stages(MyN)
             Dim Y_FT As Double = Y_Surface(FT.x, ST)
             ' A footing surface above the water level has no wave case.

@@ -282,7 +282,7 @@ Partial Module MODsoils
         Return Esv
     End Function
 
-    Sub UsedSoilsInAllDesignSections(ByRef DS() As MOD_DesignSection.DesignSection, ByRef B As List(Of MOD_BoringClass.Boring), ByRef Iused() As Integer)
+    Sub UsedSoilsInAllDesignSections(ByRef DS() As MOD_DesignSection.DesignSection, ByRef B As List(Of BoringHelpers.Boring), ByRef Iused() As Integer)
         Dim i As Integer = 0
         Do Until i > DS.GetUpperBound(0)
             UsedSoils(DS(i), B, Iused)
@@ -299,7 +299,7 @@ Partial Module MODsoils
         Loop
 
     End Sub
-    Sub UsedSoils(ByRef DS As MOD_DesignSection.DesignSection, ByRef B As List(Of MOD_BoringClass.Boring), ByRef Iused() As Integer)
+    Sub UsedSoils(ByRef DS As MOD_DesignSection.DesignSection, ByRef B As List(Of BoringHelpers.Boring), ByRef Iused() As Integer)
         Dim ub1 As Integer
         If Iused Is Nothing Then
             ub1 = -1

@@ -385,7 +385,7 @@ Partial Module ModMain
     ''' Only cohesive soils use profiles. Tags are tried in order, and the first profile that both
     ''' applies to this soil and has a value at Z wins.
     ''' </summary>
-    Public Function ReturnSuProfilePointAtEL(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of MOD_SuProfile.SuProfile)) As MOD_SuProfile.SuProfilePoint
+    Public Function ReturnSuProfilePointAtEL(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile)) As ProfileStore.ProfilePoint
         If DS.SuProfileTags.Count = 0 Then Return Nothing
         If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Return Nothing
         For Each t In DS.SuProfileTags
@@ -404,11 +404,11 @@ Partial Module ModMain
         Return Nothing
     End Function
 
-    Public Sub AdjustForSoilSuProfiles(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of MOD_SuProfile.SuProfile))
+    Public Sub AdjustForSoilSuProfiles(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile))
         AdjustForSoilSuProfiles(MySL, MySoilIndex, MyN, MyB, DS.SuProfileTags, Z, L)
 
     End Sub
-    Public Sub AdjustForSoilSuProfiles(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As MOD_BoringClass.Boring, ByRef SuTags As List(Of String), ByRef Z As Double, ByRef L As List(Of MOD_SuProfile.SuProfile))
+    Public Sub AdjustForSoilSuProfiles(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef SuTags As List(Of String), ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile))
         If SuTags.Count = 0 Then Exit Sub
         If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Exit Sub
         For Each t In SuTags
@@ -428,7 +428,7 @@ Partial Module ModMain
         Next
 
     End Sub
-    Public Function ReturnSuProfiles(ByRef InitVal As Double, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of MOD_SuProfile.SuProfile), ByRef MyOCR As Double) As Double
+    Public Function ReturnSuProfiles(ByRef InitVal As Double, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef MyOCR As Double) As Double
         If DS.SuProfileTags.Count = 0 Then Return InitVal
         If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Return InitVal
         For Each t In DS.SuProfileTags
@@ -449,7 +449,7 @@ Partial Module ModMain
         Return InitVal
     End Function
 
-    Public Sub AdjustForSoilSpringSuProfiles(ByRef SP As MOD_SoilSpringDeepEX.SoilSpring, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of MOD_SuProfile.SuProfile), ByRef LF_SU As Double)
+    Public Sub AdjustForSoilSpringSuProfiles(ByRef SP As MOD_SoilSpringDeepEX.SoilSpring, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef LF_SU As Double)
         If DS.SuProfileTags.Count = 0 Then Exit Sub
         If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Exit Sub
         For Each t In DS.SuProfileTags

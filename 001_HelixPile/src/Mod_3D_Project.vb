@@ -105,19 +105,19 @@ Module MOD_3D_Project
         Public DesignSections As MOD_DesignSection.DesignSection()
 
 
-        Public SuProfiles As New List(Of MOD_SuProfile.SuProfile)
+        Public SuProfiles As New List(Of ProfileStore.Profile)
 
         Public Soils As New List(Of MODsoils.Soil)
-        Public Borings As New List(Of MOD_BoringClass.Boring)
+        Public Borings As New List(Of BoringHelpers.Boring)
         Public WallSections As New List(Of Object)
-        Public CPTlogs As New List(Of MOD_ImportCPT.CPTlog)
+        Public CPTlogs As New List(Of CptAnalysis.CptSounding)
         Public SPT_Records As New List(Of MOD_SPT.SPT_Record)
         Public DCP_Records As New List(Of MOD_DCP.DCP_Record)
 
         Public Footings As New List(Of MOD_Footings.Footing)
-        Public Buildings As New List(Of MOD_Buildings.Building)
+        Public Buildings As New List(Of BuildingModel.Building)
 
-        Public UniformAreaSurcharges As New List(Of MOD_UniformAreaSurcharge.UniformAreaSurcharge)
+        Public UniformAreaSurcharges As New List(Of UniformSurchargeTools.UniformSurcharge)
         ''' <summary>
         ''' Arrays, unlike the lists around them, start as Nothing.
         ''' </summary>
@@ -134,7 +134,7 @@ Module MOD_3D_Project
 
         Public PileFinConfigs As New List(Of MOD_PileFins.PileFinConfiguration)
 
-        Public MapRef As New MOD_MapReferences.MapReference
+        Public MapRef As New MapDataHelpers.MapData
 
 
         Public Sub ResetAllDesignSections()
@@ -1526,7 +1526,7 @@ Module MOD_3D_Project
         ''' valid design section index whose BoringIndex lies inside Borings, because neither is
         ''' checked here.
         ''' </summary>
-        Public Sub ExportAllCPTlistToBoringsAndSoils(ByRef nDES As Integer, ByRef MyCPT As List(Of MOD_ImportCPT.CPTlog),
+        Public Sub ExportAllCPTlistToBoringsAndSoils(ByRef nDES As Integer, ByRef MyCPT As List(Of CptAnalysis.CptSounding),
                                                          Optional ByRef RangePercent As Double = 50.0,
                                                          Optional ByVal MinusStdDevVal As Double = 1.0,
                                                          Optional ByVal MergeAll As Boolean = False,
@@ -1609,7 +1609,7 @@ Module MOD_3D_Project
         ''' exception inside is caught and dropped, so a failure ends the import silently, and any
         ''' boring already appended by then stays in the list.
         ''' </summary>
-        Public Sub ExportSingleCPTlog(ByRef MyCPT As MOD_ImportCPT.CPTlog,
+        Public Sub ExportSingleCPTlog(ByRef MyCPT As CptAnalysis.CptSounding,
                                   Optional ByRef RangePercent As Double = 50.0,
                                   Optional ByVal MinusStdDevVal As Double = 1.0,
                                   Optional ByVal AskMessages As Boolean = True,

@@ -615,7 +615,7 @@ Module OpenSeesOperator
         End If
     End Sub
 
-    Sub getPushoverFYpilegroup(url As String, ByRef PY As PileCapMeshResults, Optional dir As Integer = 0)
+    Sub getPushoverFYpilegroup(url As String, ByRef PY As DeformationPlotHelpers.DeformationPlot, Optional dir As Integer = 0)
 
         Dim filename As String = url & "PushoverOut.out"
         If My.Computer.FileSystem.FileExists(filename) = True Then

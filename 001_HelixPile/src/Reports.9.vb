@@ -217,7 +217,7 @@ Partial Module Reports
         ''' Renders the axial load vs moment envelope of DET as an image and appends it to REP1. An
         ''' empty GraphTitle keeps the default title.
         ''' </summary>
-        Public Shared Sub AddDetaileSectionEnvelopeToReport(ByRef REP1 As XtraReportBuilder, ByRef DET As MOD_ConcreteDetailSection.ConcreteDetailedSection, Optional GraphTitle As String = "")
+        Public Shared Sub AddDetaileSectionEnvelopeToReport(ByRef REP1 As XtraReportBuilder, ByRef DET As SectionAnalysis.SectionState, Optional GraphTitle As String = "")
             Dim graph As New correlationControl.CorrelationValuePicker
             graph.GraphControl.GraphPane.Border.IsVisible = False
             graph.GraphControl.GraphPane.Border.IsVisible = False

@@ -850,7 +850,7 @@ Module MOD_SlabStripGenerator
             F.RAT_MAX_STR = Math.Max(F.RAT_MAX_STR_MOMENT, F.RAT_MAX_STR_SHEAR)
 
         End Sub
-        Public Shared Sub CalculateMomentsForStripSegment(ByRef o As SlabStripSegment, ByRef R As List(Of MOD_PileCapResults.PileCapMeshResults),
+        Public Shared Sub CalculateMomentsForStripSegment(ByRef o As StripModel.StripSegment, ByRef R As List(Of DeformationPlotHelpers.DeformationPlot),
                                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As Footing)
             '*( Calculate the results of the slab strip segment coordinates and results                           *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
@@ -884,7 +884,7 @@ Module MOD_SlabStripGenerator
             Next
 
         End Sub
-        Public Shared Sub CalculateMomentsForStripSegmentFE(ByRef o As SlabStripSegment, ByRef R As FEpilegroup3D,
+        Public Shared Sub CalculateMomentsForStripSegmentFE(ByRef o As StripModel.StripSegment, ByRef R As FEpilegroup3D,
                                                     ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As Footing)
             '*( Calculate the results of the slab strip segment coordinates and results                           *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
@@ -918,8 +918,8 @@ Module MOD_SlabStripGenerator
 
         End Sub
 
-        Public Shared Sub GetSlabStripSegmentTotalMoments(ByRef o As SlabStripResults,
-                                        ByRef Width As Double, ByRef DX As Double, ByRef R As MOD_PileCapResults.PileCapMeshResults)
+        Public Shared Sub GetSlabStripSegmentTotalMoments(ByRef o As StripModel.StripResults,
+                                        ByRef Width As Double, ByRef DX As Double, ByRef R As DeformationPlotHelpers.DeformationPlot)
 
             '!( Get Moments of strip by integration of the slab analysis results,   *
             '(     Only moments are integrated in this section considering contributions from shear and torsion
@@ -1010,7 +1010,7 @@ Module MOD_SlabStripGenerator
             o.Vmax = Mod_Math.Array_FindMax(o.Vxx)
             o.Vmin = Mod_Math.Array_FindMin(o.Vxx)
         End Sub
-        Public Shared Sub GetSlabStripSegmentTotalMomentsFE(ByRef o As SlabStripResults,
+        Public Shared Sub GetSlabStripSegmentTotalMomentsFE(ByRef o As StripModel.StripResults,
                                         ByRef Width As Double, ByRef DX As Double, ByRef R As FEpilegroup3D,
                                         ByRef MyN As Integer)
 
@@ -1094,8 +1094,8 @@ Module MOD_SlabStripGenerator
             o.Vmax = Mod_Math.Array_FindMax(o.Vxx)
             o.Vmin = Mod_Math.Array_FindMin(o.Vxx)
         End Sub
-        Public Shared Sub GetSlabStripSegmentMoment(ByRef o As SlabStripResults,
-                                        ByRef R As MOD_PileCapResults.PileCapMeshResults)
+        Public Shared Sub GetSlabStripSegmentMoment(ByRef o As StripModel.StripResults,
+                                        ByRef R As DeformationPlotHelpers.DeformationPlot)
 
             Dim iMax As Integer
             iMax = o.x.GetUpperBound(0)
@@ -1120,7 +1120,7 @@ Module MOD_SlabStripGenerator
             Next
 
         End Sub
-        Public Shared Sub GetSlabStripSegmentMomentFE(ByRef o As SlabStripResults,
+        Public Shared Sub GetSlabStripSegmentMomentFE(ByRef o As StripModel.StripResults,
                                         ByRef R As FEpilegroup3D, ByRef MyN As Integer)
 
             Dim iMax As Integer
@@ -1142,7 +1142,7 @@ Module MOD_SlabStripGenerator
             Next
 
         End Sub
-        Public Shared Sub CalculateMaxMinFactoredForSlabStripSegment(ByRef o As SlabStripSegment, ByRef DS As DesignSection)
+        Public Shared Sub CalculateMaxMinFactoredForSlabStripSegment(ByRef o As StripModel.StripSegment, ByRef DS As DesignSection)
             '*( Calculates the maximum and minimum factored slab strip segment analysis results,              *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
             '*************************************************************************************************
@@ -1243,7 +1243,7 @@ Module MOD_SlabStripGenerator
                 Next
             Next
         End Sub
-        Public Shared Function GenerateConcreteSectionFromStripSeg(ByRef o As SlabStripSegment, ByRef H As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As ConcreteSection
+        Public Shared Function GenerateConcreteSectionFromStripSeg(ByRef o As StripModel.StripSegment, ByRef H As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As ConcreteSection
             Dim j As Integer
             GenerateConcreteSectionFromStripSeg = New ConcreteSection(j)
             GenerateConcreteSectionFromStripSeg.H = H
@@ -1319,7 +1319,7 @@ Module MOD_SlabStripGenerator
 
             Next
         End Sub
-        Public Shared Sub StripSegmentCalculateMcapTopBotUltimate(ByRef o As SlabStripSegment, ByRef CC As ConcreteCode, ByRef Hcap As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
+        Public Shared Sub StripSegmentCalculateMcapTopBotUltimate(ByRef o As StripModel.StripSegment, ByRef CC As ConcreteCode, ByRef Hcap As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                    ByRef McapTOP As Double, ByRef McapBOT As Double, ByRef vCAPtop As Double, ByRef vCAPbot As Double)
             '**************************************************************
             '* Get The positive and negative moment capacities for each strip segment       *
@@ -1415,7 +1415,7 @@ Module MOD_SlabStripGenerator
 
 
         End Sub
-        Public Shared Sub GenerateBarsSlabStrip(ByRef o As SlabStripSegment, ByRef ELref As Double, ByRef t As Double, ByRef isPileStrip As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef st As SlabStrip)
+        Public Shared Sub GenerateBarsSlabStrip(ByRef o As StripModel.StripSegment, ByRef ELref As Double, ByRef t As Double, ByRef isPileStrip As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef st As SlabStrip)
             '********************************************************
             '* Generates the reinforcement bars   with coordindates along the slabstrip or the strip segment
             '**************************************************************
@@ -1686,7 +1686,7 @@ Module MOD_SlabStripGenerator
                 Next
             Next
         End Sub
-        Public Shared Sub RepositionSlabStripPlacedRebars(ByRef o As SlabStripSegment, ByRef ELref As Double, ByRef T As Double)
+        Public Shared Sub RepositionSlabStripPlacedRebars(ByRef o As StripModel.StripSegment, ByRef ELref As Double, ByRef T As Double)
             Dim AngT As Double
             AngT = FindAnglefromX(o.N1global, o.N2global)
             Dim ANgB As Double
@@ -2037,7 +2037,7 @@ Module MOD_SlabStripGenerator
 
             Return HasDesignErrors
         End Function
-        Public Shared Sub PassConcreteSectionToSlabStrip(ByRef o As SlabStripSegment, ByRef C As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
+        Public Shared Sub PassConcreteSectionToSlabStrip(ByRef o As StripModel.StripSegment, ByRef C As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                           ByVal PassTopReinforcement As Boolean, ByVal PassBotReinforcement As Boolean)
             If PassBotReinforcement = True Then
                 o.RBOT.Clear()

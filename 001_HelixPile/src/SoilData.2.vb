@@ -12,7 +12,7 @@ Partial Public Class SoilData
     Private _columnCount As Integer = -1
 
     ' We need to make a copy of the pile classes - if the user hits cancel this allows us to revert back to the previous state
-    Private _layers As New List(Of EarthPressure.Soil)
+    Private _layers As New List(Of MODsoils.Soil)
 
     Dim _copiedIndex As Integer = -1
     Private _indexList As New List(Of Integer)

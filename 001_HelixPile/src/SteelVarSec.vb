@@ -15,9 +15,9 @@ Class SteelVarSec
     Public HasConcrete As Boolean
 
     Friend SectionConcreteSection As SectionModule.ConcreteSection
-    Friend DetailedSection As MOD_ConcreteDetailSection.ConcreteDetailedSection
-    Friend DetailedSectionYY As MOD_ConcreteDetailSection.ConcreteDetailedSection
-    Friend steelbeam As New MOD_SteelBeams.SteelBeam
+    Friend DetailedSection As SectionAnalysis.SectionState
+    Friend DetailedSectionYY As SectionAnalysis.SectionState
+    Friend steelbeam As New SteelBeamXml.SteelBeamSection
     'variables used for graphics
     Public SectionGraphics As New GraphicsSteel
     Public SideGraphics As New GraphicsSteelSide

@@ -8,8 +8,8 @@ Friend Class TimberCirSec
     Private Aeq As Single
     Public TimberId As Integer
     Friend SectionConcreteSection As ConcreteSection 'used for collapsing and stuff
-    Friend DetailedSection As ConcreteDetailedSection
-    Friend DetailedSectionYY As ConcreteDetailedSection
+    Friend DetailedSection As SectionAnalysis.SectionState
+    Friend DetailedSectionYY As SectionAnalysis.SectionState
     Public SectionGraphics As New GraphicsTimberCirc
     Public SideGraphics As New GraphicsTimberCircSide
     Public numVertex As Integer = 99

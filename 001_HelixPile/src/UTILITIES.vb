@@ -12,7 +12,7 @@ Module MOD_AreaLoad
         Public Load As New List(Of StageAreaLoadParameters)
         Public Perim As New SurfaceLineModule.SurfaceLine
         Public LoadIsNormal As Boolean = True
-        Public LoadVector As New MOD_RC_Slab.Node3D
+        Public LoadVector As New SlabReinforcement.SlabPoint
 
         Public Sub New()
             Me.Name = "New area load"

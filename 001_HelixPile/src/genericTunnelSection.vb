@@ -10,8 +10,8 @@ Partial Class genericTunnelSection
     Dim points As List(Of MeshNode)
     Dim segments As List(Of MeshPolySegment)
     Public Areas As List(Of MeshPolySegment)
-    Public ExternalSections As List(Of SegmentGroup) 'external
-    Public InternalSections As List(Of SegmentGroup) 'internal
+    Public ExternalSections As List(Of PolySection) 'external
+    Public InternalSections As List(Of PolySection) 'internal
 
     'these variables are used to scale subdivs in the nonlinear tunnel visualization form
     Public Lmax As Double

@@ -168,7 +168,7 @@ Partial Module ModMain
                          ByVal ELW As Double,
                          ByVal u As Double,
                          ByRef MyST As MOD_StageClass.Stage,
-                         ByRef MyB As MOD_BoringClass.Boring,
+                         ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
                          ByRef MySoils As List(Of MODsoils.Soil),
@@ -200,7 +200,7 @@ Partial Module ModMain
                          ByVal ELW As Double,
                          ByVal u As Double,
                          ByRef MyST As MOD_StageClass.Stage,
-                         ByRef MyB As MOD_BoringClass.Boring,
+                         ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
                          ByRef MySoils As List(Of MODsoils.Soil),
@@ -229,7 +229,7 @@ Partial Module ModMain
                          ByVal Y As Double,
                          ByVal ELW As Double,
                          ByVal u As Double,
-                         ByRef MyB As MOD_BoringClass.Boring,
+                         ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
                          ByRef MySoils As List(Of MODsoils.Soil),
@@ -263,7 +263,7 @@ Partial Module ModMain
                         ByVal ELW As Double,
                         ByVal u As Double,
                         ByRef MyST As MOD_StageClass.Stage,
-                        ByRef MyB As MOD_BoringClass.Boring,
+                        ByRef MyB As BoringHelpers.Boring,
                         ByVal AddWaterAboveY As Boolean, ByVal MyU As Integer,
                         ByRef MySoils As List(Of MODsoils.Soil),
                         ByRef DS As MOD_DesignSection.DesignSection,
@@ -458,7 +458,7 @@ Partial Module ModMain
                               ByRef X As Double,
                               ByRef Z As Double,
                               ByRef DS As MOD_DesignSection.DesignSection,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
@@ -505,7 +505,7 @@ Partial Module ModMain
                               ByVal X As Double,
                               ByVal Z As Double,
                               ByRef MyST As MOD_StageClass.Stage,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
@@ -546,7 +546,7 @@ Partial Module ModMain
                               ByRef X As Double,
                               ByRef Z As Double,
                               ByRef MyST As MOD_StageClass.Stage,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
@@ -564,7 +564,7 @@ Partial Module ModMain
                               ByVal X As Double,
                               ByVal Z As Double,
                               ByRef MyST As MOD_StageClass.Stage,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef UseCustomLineMode As Boolean) As Integer
 
@@ -583,7 +583,7 @@ Partial Module ModMain
     Public Function LayerAt_XYZ_Simple(ByVal MyN As Integer,
                                        ByVal X As Double,
                                        ByVal Z As Double,
-                                       ByRef MyB As MOD_BoringClass.Boring,
+                                       ByRef MyB As BoringHelpers.Boring,
                                        ByRef DS As MOD_DesignSection.DesignSection) As Integer
 
         ' Custom-line mode is taken from DS.
@@ -595,7 +595,7 @@ Partial Module ModMain
                                   ByVal X As Double,
                                   ByVal Z As Double,
                                   ByRef MyST As MOD_StageClass.Stage,
-                                  ByRef MyB As MOD_BoringClass.Boring,
+                                  ByRef MyB As BoringHelpers.Boring,
                                   ByRef DS As MOD_DesignSection.DesignSection,
                                   ByRef UseCustomLineMode As Boolean) As Integer
 
@@ -615,7 +615,7 @@ Partial Module ModMain
                                   ByVal X As Double,
                                   ByVal Z As Double,
                                   ByRef MyST As MOD_StageClass.Stage,
-                                  ByRef MyB As MOD_BoringClass.Boring,
+                                  ByRef MyB As BoringHelpers.Boring,
                                   ByRef DS As MOD_DesignSection.DesignSection,
                                   ByRef UseCustomLineMode As Boolean) As Integer
 
@@ -641,7 +641,7 @@ Partial Module ModMain
                               ByRef X As Double,
                               ByRef Z As Double,
                               ByRef DS As MOD_DesignSection.DesignSection,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
                               ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,

@@ -557,7 +557,7 @@ Partial Module MOD_DeepCalculator
         ''' Returns the wall result nearest in plan to n, or Nothing when there are no walls or
         ''' results. With `&lt;=`, a later result wins a tie.
         ''' </summary>
-        Public Shared Function ReturnClosestWallResultToNode3D(ByRef n As Node3D, ByRef F As Footing) As WallResults
+        Public Shared Function ReturnClosestWallResultToNode3D(ByRef n As SlabReinforcement.SlabPoint, ByRef F As Footing) As WallResults
             If F.SideWalls Is Nothing Then Return Nothing
             If F.SideWalls.Count = 0 Then Return Nothing
 
@@ -592,7 +592,7 @@ Partial Module MOD_DeepCalculator
         ''' Builds one type 28 load between n1 and n2 with one entry per IsActive stage. Stages
         ''' without values keep default parameters. Returns Nothing if no stage has uplift.
         ''' </summary>
-        Public Shared Function GenerateUpliftLinearWaveLoad(ByRef w1 As WallResults, ByRef w2 As WallResults, ByRef n1 As Node3D, ByRef n2 As Node3D, ByRef IsActive() As Boolean) As Object
+        Public Shared Function GenerateUpliftLinearWaveLoad(ByRef w1 As WallResults, ByRef w2 As WallResults, ByRef n1 As SlabReinforcement.SlabPoint, ByRef n2 As SlabReinforcement.SlabPoint, ByRef IsActive() As Boolean) As Object
             Dim NewLL As New LinearLoad
 
             NewLL.ForceType = 0
