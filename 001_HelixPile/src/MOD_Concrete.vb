@@ -1573,7 +1573,7 @@ EndOfCalc:
                                              ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As MOD_Concrete.Rebar, ByVal Smin As Double,
                                              ByVal Smax As Double, ByVal DS As Double, ByVal IncreaseThickness As Boolean,
                                              ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInfoHelper.ProjectInfo2,
-                                             ByRef MCONC() As MOD_Materials.StructuralMaterial)
+                                             ByRef MCONC() As MaterialRoutines.Material)
         Dim i As Integer
         Dim Pu As Double
         Dim Mu As Double
@@ -1894,7 +1894,7 @@ EndOfFunction:
                                           ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As MOD_Concrete.Rebar, ByVal Smin As Double,
                                           ByVal Smax As Double, ByVal DS As Double, ByVal IncreaseThickness As Boolean,
                                           ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInfoHelper.ProjectInfo2,
-                                          ByRef MCONC() As MOD_Materials.StructuralMaterial)
+                                          ByRef MCONC() As MaterialRoutines.Material)
         'This routine will make sure the section is capable of doing its job while subjected to moment. If not
         'it will increase reinforcement whenever possible. If it is not possible to increase
         'reinnforcement then minimum spacing is increased if it is increased section hight will be increased if not
@@ -2177,8 +2177,8 @@ EndOfFunction:
                                           ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As MOD_Concrete.Rebar, ByVal Smin As Double,
                                           ByVal Smax As Double, ByVal DS As Double, ByVal IncreaseThickness As Boolean,
                                           ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInfoHelper.ProjectInfo2,
-                                          ByRef MCONC() As MOD_Materials.StructuralMaterial,
-                                          ByRef MREB() As MOD_Materials.StructuralMaterial)
+                                          ByRef MCONC() As MaterialRoutines.Material,
+                                          ByRef MREB() As MaterialRoutines.Material)
         'This routine will make sure the section is capable of doing its job while subjected to moment. If not
         'it will increase reinforcement whenever possible. If it is not possible to increase
         'reinnforcement then minimum spacing is increased if it is increased section hight will be increased if not
@@ -3623,8 +3623,8 @@ EndOfFunction:
     ''' </summary>
     Public Function CIRCOL_MultCONV(ByRef S As ConcreteSection, ByVal Paxial As Double, ByVal MyU As Integer, _
                                     ByVal IsSpiral As Boolean, ByVal Fspy As Double, ByVal Asp As Double,
-                                    ByRef MCONC() As MOD_Materials.StructuralMaterial,
-                                    ByRef MREB() As MOD_Materials.StructuralMaterial,
+                                    ByRef MCONC() As MaterialRoutines.Material,
+                                    ByRef MREB() As MaterialRoutines.Material,
                                     ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim ST As New MOD_ConcreteSections.ConcreteSection(0)
         Dim P1 As Double

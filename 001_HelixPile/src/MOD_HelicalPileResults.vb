@@ -537,10 +537,10 @@ Module MOD_HelicalPileResults
         Public YallComp_PY As Double
         Public CalculationState As Integer
 
-        Public Px_Group As New MOD_PYred.PYred
-        Public Py_Group As New MOD_PYred.PYred
-        Public Pz_Group As New MOD_PYred.PYred
-        Public Pz_Bearing_Group As New MOD_PYred.PYred
+        Public Px_Group As New LoadAnalysis.LoadSeries
+        Public Py_Group As New LoadAnalysis.LoadSeries
+        Public Pz_Group As New LoadAnalysis.LoadSeries
+        Public Pz_Bearing_Group As New LoadAnalysis.LoadSeries
 
         Public soilMeshResults As New List(Of MOD_PileCapResults.SoilmeshResults)
         Public PYlateralSprings() As PYresponse

@@ -6,7 +6,7 @@ Partial Module MOD_PileSettlementAnalysis
 
     Partial Public Class PileAnalysisCalculator
 
-        Public Shared Function CalculatePileWeightOnStressPoints(ByRef STRP As StressPoint, ByVal capVal As List(Of Double), ByRef LoadType As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MCONC() As StructuralMaterial, ByRef MSTL() As StructuralMaterial, ByRef MTIMB() As StructuralMaterial, ByRef HP As Helical_Pile) As Double
+        Public Shared Function CalculatePileWeightOnStressPoints(ByRef STRP As StressPoint, ByVal capVal As List(Of Double), ByRef LoadType As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MCONC() As MaterialRoutines.Material, ByRef MSTL() As MaterialRoutines.Material, ByRef MTIMB() As MaterialRoutines.Material, ByRef HP As Helical_Pile) As Double
             'Int (StressPointDistanceBetweenNodes (x)*(yi+(STRP.X(b-1))/Li)dx, a, b)
             Dim dX As Double
             Dim capValSp(STRP.X.GetUpperBound(0)) As Double 'capcacity at stress points

@@ -6,7 +6,7 @@ Partial Module MOD_PileSettlementAnalysis
 
     Partial Public Class PileAnalysisCalculator
 
-        Public Sub CalculatePXPYlateralInteractionFactors(ByRef F As MOD_Footings.Footing, ByRef PRED_XX() As MOD_PYred.PYred, ByRef PRED_YY() As MOD_PYred.PYred, ByRef PRED() As MOD_PYred.PYred, _
+        Public Sub CalculatePXPYlateralInteractionFactors(ByRef F As MOD_Footings.Footing, ByRef PRED_XX() As LoadAnalysis.LoadSeries, ByRef PRED_YY() As LoadAnalysis.LoadSeries, ByRef PRED() As LoadAnalysis.LoadSeries, _
                                                               ByRef nStages As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef DS As MOD_DesignSection.DesignSection)
             ' PRED is filled for every pile whatever the mode, since mode 0 needs it. The caller
             ' sizes PRED, PRED_XX and PRED_YY to the pile count, because they are not resized
@@ -56,7 +56,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Case Else
             End Select
         End Sub
-        Public Sub CalculatePZaxialInteractiorFactors(ByRef F As MOD_Footings.Footing, ByRef PredAxl() As MOD_PYred.PYred, ByRef PredAxlBearing() As MOD_PYred.PYred, ByRef nStages As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of MODsoils.Soil))
+        Public Sub CalculatePZaxialInteractiorFactors(ByRef F As MOD_Footings.Footing, ByRef PredAxl() As LoadAnalysis.LoadSeries, ByRef PredAxlBearing() As LoadAnalysis.LoadSeries, ByRef nStages As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of MODsoils.Soil))
             ' The ByRef arrays are replaced, so any arrays the caller passed in are discarded.
             ReDim PredAxl(F.Piles.Count - 1)
             ReDim PredAxlBearing(F.Piles.Count - 1)
@@ -309,7 +309,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' that stage's resultant horizontal load. Example: Pred 0.8 with the load at 30 degrees
         ''' gives XX = 0.8 × cos30 = 0.69 and YY = 0.8 × sin30 = 0.40.
         ''' </summary>
-        Public Sub AdjustPileCapXXYYinteractionForTrueAngle(ByRef F As MOD_Footings.Footing, ByRef PRred() As MOD_PYred.PYred, ByRef PRred_XX() As MOD_PYred.PYred, ByRef PRred_YY() As MOD_PYred.PYred)
+        Public Sub AdjustPileCapXXYYinteractionForTrueAngle(ByRef F As MOD_Footings.Footing, ByRef PRred() As LoadAnalysis.LoadSeries, ByRef PRred_XX() As LoadAnalysis.LoadSeries, ByRef PRred_YY() As LoadAnalysis.LoadSeries)
             Dim N = F.IsActive.GetUpperBound(0)
             Dim Theta(N), Vtot(N) As Double
 

@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
         Public Sub SetFreeLengthForInternalPilesAuto(ByRef MyN As Integer, ByRef FT As Footing, ByRef DS As DesignSection,
-                                                     ByRef MySoils As List(Of Soil), ByRef PaxlSide() As PYred, ByRef P3 As Project3D_Deep)
+                                                     ByRef MySoils As List(Of Soil), ByRef PaxlSide() As LoadAnalysis.LoadSeries, ByRef P3 As Project3D_Deep)
 
             ' This list holds the PointIsWithinOffset result for each pile, in the same order as
             ' FT.Piles. True selects the branch that computes the free length.

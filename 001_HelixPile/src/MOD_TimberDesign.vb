@@ -278,7 +278,7 @@ Module MOD_TimberDesign
             'Axially Loaded Tension Members
             Return Asection * Ft * MyI.ConvFY
         End Function
-        Public Sub AnalyzePost(ByRef SEC As TimberSection, ByRef MyL As BeamLoad, ByRef BC As SteelBeamXml.BeamCheckData, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As StructuralMaterial, ByRef TC As TimberDesignCode, ByRef IsCompMember As Boolean, ByRef IsTempMember As Boolean)
+        Public Sub AnalyzePost(ByRef SEC As TimberSection, ByRef MyL As BeamLoad, ByRef BC As SteelBeamXml.BeamCheckData, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As MaterialRoutines.Material, ByRef TC As TimberDesignCode, ByRef IsCompMember As Boolean, ByRef IsTempMember As Boolean)
             ' WideFaceLoading is always passed as False here, so the wide-face size factors are
             ' never used from this path.
             Analyze(SEC.D, SEC.A, BC.Lx, MyL, BC, MyI, MAT, TC, SEC.b, SEC.SectionType, BC.Ly, IsCompMember, IsTempMember, False, SEC.GradeType, SEC.WoodType)
@@ -287,7 +287,7 @@ Module MOD_TimberDesign
         ''' Repeats the bending-strength steps of Analyze without running a check. A change to one
         ''' must be made in the other, or the two Fb values will differ.
         ''' </summary>
-        Public Function ReturnFb(ByRef d As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As StructuralMaterial, ByRef TC As TimberDesignCode, ByRef b As Double, ByRef SectionType As Integer, ByVal IsCompressionMember As Boolean, ByVal IsTempMember As Boolean, Optional ByVal WideFaceLoading As Boolean = False, Optional ByVal GradeType As Integer = GradeType_SelectStructural, Optional ByVal WoodType As Integer = WoodType_General)
+        Public Function ReturnFb(ByRef d As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As MaterialRoutines.Material, ByRef TC As TimberDesignCode, ByRef b As Double, ByRef SectionType As Integer, ByVal IsCompressionMember As Boolean, ByVal IsTempMember As Boolean, Optional ByVal WideFaceLoading As Boolean = False, Optional ByVal GradeType As Integer = GradeType_SelectStructural, Optional ByVal WoodType As Integer = WoodType_General)
             Dim FBx As Double
             FBx = MAT.Fb * TC.PHI_B
             Dim CKF1 As Double, CKF2 As Double, Fbo As Double, Cf_Fb As Double
@@ -310,7 +310,7 @@ Module MOD_TimberDesign
         ''' capacities into BC. The strength steps are repeated in ReturnFb and must stay in step
         ''' with it.
         ''' </summary>
-        Public Sub Analyze(ByRef d As Double, ByRef Asection As Double, ByRef LeX As Double, ByRef MyL As BeamLoad, ByRef BC As SteelBeamXml.BeamCheckData, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As StructuralMaterial, ByRef TC As TimberDesignCode, ByRef b As Double, ByRef SectionType As Integer, ByRef LeY As Double, ByVal IsCompressionMember As Boolean, ByVal IsTempMember As Boolean, Optional ByVal WideFaceLoading As Boolean = False, Optional ByVal GradeType As Integer = GradeType_SelectStructural, Optional ByVal WoodType As Integer = WoodType_General)
+        Public Sub Analyze(ByRef d As Double, ByRef Asection As Double, ByRef LeX As Double, ByRef MyL As BeamLoad, ByRef BC As SteelBeamXml.BeamCheckData, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MAT As MaterialRoutines.Material, ByRef TC As TimberDesignCode, ByRef b As Double, ByRef SectionType As Integer, ByRef LeY As Double, ByVal IsCompressionMember As Boolean, ByVal IsTempMember As Boolean, Optional ByVal WideFaceLoading As Boolean = False, Optional ByVal GradeType As Integer = GradeType_SelectStructural, Optional ByVal WoodType As Integer = WoodType_General)
             Dim FBx As Double, Fcx As Double, Fvx As Double, Ftx As Double
             ' Each base strength is multiplied by the code factor first; MAT.Fb = 2.0 with PHI_B =
             ' 0.85 gives 1.7.
@@ -709,7 +709,7 @@ Module MOD_TimberDesign
         ''' picks when OptAsk is set. A return of -1 means no candidate passed.
         ''' </summary>
         Public Function Optimize(ByRef T1 As List(Of TimberSection), ByRef SEC As TimberSection, ByRef MyL As BeamLoad, ByRef BC As SteelBeamXml.BeamCheckData,
-            ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef TC As TimberDesignCode, ByRef FS_LL As Double, ByRef MyDescribe As String, ByVal OptAsk As Boolean, ByVal IsCompMember As Boolean, ByVal IsTempMember As Boolean, ByRef Timber() As StructuralMaterial) As Integer
+            ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef TC As TimberDesignCode, ByRef FS_LL As Double, ByRef MyDescribe As String, ByVal OptAsk As Boolean, ByVal IsCompMember As Boolean, ByVal IsTempMember As Boolean, ByRef Timber() As MaterialRoutines.Material) As Integer
             Dim lINT As Integer = T1.Count - 1
             Dim BCC(lINT) As Beam_Check
             Dim I As Integer

@@ -129,11 +129,11 @@ Partial Module ModMain
     Public Show_Soil_CF As Boolean
 
     Public Codes() As DesignCode
-    Public Concrete() As StructuralMaterial
-    Public Steel() As StructuralMaterial
-    Public RebarSteel() As StructuralMaterial
-    Public Timber() As StructuralMaterial
-    Public UserMat() As StructuralMaterial
+    Public Concrete() As MaterialRoutines.Material
+    Public Steel() As MaterialRoutines.Material
+    Public RebarSteel() As MaterialRoutines.Material
+    Public Timber() As MaterialRoutines.Material
+    Public UserMat() As MaterialRoutines.Material
     Public CurrentLanguage As Lang.Language
     Public nDesignSection As Integer
     Public OptionSetActualScale As Boolean

@@ -763,7 +763,7 @@ Partial Module Reports
 
 
 #Region "BASICS"
-        Shared Function structuralMaterialString(ByRef mat As MOD_Materials.StructuralMaterial) As String
+        Shared Function structuralMaterialString(ByRef mat As MaterialRoutines.Material) As String
             ' The type text comes from a key offset by 100. For example, mat.Type = 2 looks up
             ' "Str102". A type code must map to an existing key in that range.
             structuralMaterialString = lstr("Str326") + mat.Name + ": " + lstr("Str327") + lstr("Str" + CStr(100 + mat.Type))

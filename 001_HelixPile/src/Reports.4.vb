@@ -49,7 +49,7 @@ Partial Module Reports
         ''' the two-row column header, and a detail band holding one row per material. Returns
         ''' Nothing when the array is Nothing or any step throws.
         ''' </summary>
-        Private Shared Function structuralMaterial(materialType As Integer, ByRef materials() As MOD_Materials.StructuralMaterial) As DevExpress.XtraReports.UI.XtraReport
+        Private Shared Function structuralMaterial(materialType As Integer, ByRef materials() As MaterialRoutines.Material) As DevExpress.XtraReports.UI.XtraReport
             If materials Is Nothing Then Return Nothing
 
             Dim R As DevExpress.XtraReports.UI.XtraReport = Nothing
