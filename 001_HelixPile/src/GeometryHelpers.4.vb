@@ -563,7 +563,7 @@ Partial Module GeometryHelpers
         End If
     End Function
 
-    Public Function Inter_ClosedPath_MultiYatX(ByRef xarray() As Point3, ByRef yarray_() As Double, ByRef x As Double,
+    Public Function Inter_ClosedPath_MultiYatX(ByRef xarray() As GraphDrawing2.DataPoint, ByRef yarray_() As Double, ByRef x As Double,
                                                InterValSort As Boolean, ByRef last_ As Boolean) As Boolean
 
         ' yarray_ is a collection of y where x is between the xarray values - it should be Declared with an empty space as argument

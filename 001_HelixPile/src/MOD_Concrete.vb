@@ -1520,7 +1520,7 @@ EndOfCalc:
     ''' </summary>
     Public Function ShrinkageReinforcementRatio(ByRef Icode As Integer, ByRef Fy As Double, ByRef Fc As Double,
                                                 ByRef MyU As Integer, ByRef Smax As Double, ByRef IsGFRP As Boolean,
-                                                ByRef M As MOD_GFRP_Material.GFRP_Material, ByRef Rs As Rebar,
+                                                ByRef M As MaterialLibrary.Laminate, ByRef Rs As Rebar,
                                                 ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim UserFyLimit As Double = Fy
 
@@ -2980,7 +2980,7 @@ EndOfFunction:
     ''' Spreads nBar bars evenly between the cover lines across Twidth, shifted by Yinit. Twidth =
     ''' 12, C = 2 and nBar = 5 give -4, -2, 0, 2 and 4.
     ''' </summary>
-    Sub DrawHorizontalReinforcementSet(ByRef g As Drawing.Graphics, ByRef RS As MOD_ConcreteSections.ReinforcementSet,
+    Sub DrawHorizontalReinforcementSet(ByRef g As Drawing.Graphics, ByRef RS As SectionModule.RebarGroup,
                                        ByRef xDraw As Double, ByRef Twidth As Double, ByRef Xo As Integer, ByRef Yo As Integer,
                            ByRef THETA As Double, ByRef THETArad As Double, ByRef SCL As Double,
                            ByRef Yinit As Double, ByRef nBar As Integer)

@@ -320,7 +320,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub SetSoilSpringActiveAtRestPassive(ByRef MyN As Integer, ByRef aSUR As Double, ByRef ST As Stage, ByRef s As SoilSpring)
+        Public Shared Sub SetSoilSpringActiveAtRestPassive(ByRef MyN As Integer, ByRef aSUR As Double, ByRef ST As Stage, ByRef s As SoilMath.SoilData2)
             Dim KangleA As Double = Math.PI / 2
             Dim Beta As Double = 0
 

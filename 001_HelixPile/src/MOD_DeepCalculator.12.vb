@@ -269,7 +269,7 @@ Partial Module MOD_DeepCalculator
                                                     ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                     ByRef OptUseDistributionApproach As Integer,
                                                     ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil),
-                                                    ByRef MyScratch As MOD_ScratchWriter.ScratchWriter,
+                                                    ByRef MyScratch As FileUtilities.LogFile,
                                                     ByRef P3 As HelixPile.MOD_3D_Project.Project3D_Deep,
                                                     ByRef L As List(Of MOD_Surcharges.Surcharge))
 

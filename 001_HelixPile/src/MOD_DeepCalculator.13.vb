@@ -53,7 +53,7 @@ Partial Module MOD_DeepCalculator
                                                    ByRef MyS As Surcharge,
                                                    ByRef iSur As Integer,
                                                    ByRef mElasticLoads As Double,
-                                                   ByRef MyScratch As ScratchWriter,
+                                                   ByRef MyScratch As FileUtilities.LogFile,
                                                    ByRef P3 As Project3D_Deep)
 
 

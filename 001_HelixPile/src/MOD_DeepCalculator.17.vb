@@ -65,7 +65,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Overloads Shared Function SurchargeOnSpringFromKaSV(ByRef S As SoilSpring,
+        Public Overloads Shared Function SurchargeOnSpringFromKaSV(ByRef S As SoilMath.SoilData2,
                                     ByRef MyN As Integer, ByRef SV1 As Double, ByRef ST As Stage) As Double
 
             Dim OutSv As Double = 0
@@ -83,7 +83,7 @@ Partial Module MOD_DeepCalculator
             End If
             Return OutSv
         End Function
-        Public Overloads Shared Function SurchargeOnSpringFromKoSV(ByRef S As SoilSpring, ByRef MyN As Integer,
+        Public Overloads Shared Function SurchargeOnSpringFromKoSV(ByRef S As SoilMath.SoilData2, ByRef MyN As Integer,
                                     ByRef SV1 As Double, ByRef MyW As WallResults) As Double
             Dim OutSv As Double = 0
             If (S.IsActive(MyN)) And (SV1 <> 0) Then
@@ -92,7 +92,7 @@ Partial Module MOD_DeepCalculator
             Return OutSv
         End Function
 
-        Public Overloads Shared Function SurchargeOnSpringFromKaKoSV(ByRef S As SoilSpring,
+        Public Overloads Shared Function SurchargeOnSpringFromKaKoSV(ByRef S As SoilMath.SoilData2,
                                                                     ByRef MyN As Integer, ByRef SV1 As Double, ByRef MyW As WallResults,
                                                                     ByRef ST As Stage) As Double
 

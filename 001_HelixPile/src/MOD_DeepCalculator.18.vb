@@ -370,7 +370,7 @@ Partial Module MOD_DeepCalculator
 
             End If
         End Sub
-        Private Shared Function LineLoad_TrigPressSpring(ByRef P As Double, ByRef Z1 As Double, ByRef Z2 As Double, ByRef MyEL As Double, ByRef SL As MOD_SoilSpringDeepEX.SoilSpring, ByRef MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage) As Double
+        Private Shared Function LineLoad_TrigPressSpring(ByRef P As Double, ByRef Z1 As Double, ByRef Z2 As Double, ByRef MyEL As Double, ByRef SL As SoilMath.SoilData2, ByRef MyN As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage) As Double
             ' Elevations on or outside the band get no pressure. This also returns before the
             ' divisions below when Z1 equals Z2.
             If MyEL >= Z1 OrElse MyEL <= Z2 Then Return 0.0#

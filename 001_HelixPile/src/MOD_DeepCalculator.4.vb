@@ -275,7 +275,7 @@ Partial Module MOD_DeepCalculator
         ''' zones), then applies overrides. Later calls overwrite what earlier ones set, so the
         ''' order must be kept.
         ''' </summary>
-        Public Shared Sub SetUp_SoilSpringStrengths(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByVal MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef OptCheckSuSVE_LEM As Boolean, ByRef MyScratch As MOD_ScratchWriter.ScratchWriter, ByRef Borings As List(Of BoringHelpers.Boring), ByRef Soils As List(Of MODsoils.Soil), ByRef SPT_Records As List(Of MOD_SPT.SPT_Record), ByRef CPTlogs As List(Of CptAnalysis.CptSounding), ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub SetUp_SoilSpringStrengths(ByRef MyB As BoringHelpers.Boring, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As List(Of MOD_StageClass.Stage), ByVal MyGWT As MODwater.GroundWater, ByRef MySoils As List(Of MODsoils.Soil), ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer, ByRef UseCustomLineMode As Boolean, ByRef OptCheckSuSVE_LEM As Boolean, ByRef MyScratch As FileUtilities.LogFile, ByRef Borings As List(Of BoringHelpers.Boring), ByRef Soils As List(Of MODsoils.Soil), ByRef SPT_Records As List(Of MOD_SPT.SPT_Record), ByRef CPTlogs As List(Of CptAnalysis.CptSounding), ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
 
             If UseCustomLineMode = False Then

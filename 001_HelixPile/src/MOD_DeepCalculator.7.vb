@@ -15,7 +15,7 @@ Partial Module MOD_DeepCalculator
 #Region "Setup SoilSprings"
 
 #Region "SetUpSPT"
-        Public Shared Sub Setup_SoilSpringStrengthSPT(ByRef MyEL As Double, ByRef MySP As MOD_SoilSpringDeepEX.SoilSpring, ByRef MySPT As SPT_Record, ByRef MyN As Integer, ByRef SL_EQ As Soil_Equations, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySVE As Double, ByRef IsRAD As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVEcurrent As Double, AnalysisMethodTyp As Integer)
+        Public Shared Sub Setup_SoilSpringStrengthSPT(ByRef MyEL As Double, ByRef MySP As SoilMath.SoilData2, ByRef MySPT As SPT_Record, ByRef MyN As Integer, ByRef SL_EQ As SoilModule.SoilSample, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySVE As Double, ByRef IsRAD As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVEcurrent As Double, AnalysisMethodTyp As Integer)
             ' This is the depth below the top of the SPT record. For example, TopEL 10 and node EL
             ' 4 give a depth of 6.
             Dim Elevation As Double = MySPT.TopEL - MyEL
@@ -72,7 +72,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 #End Region
 #Region "Setup SoilSprings CPT"
-        Public Shared Sub Setup_SoilSpringStrengthsCPT(ByRef MyW As WallResults, ByRef SL_EQ As Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection,
+        Public Shared Sub Setup_SoilSpringStrengthsCPT(ByRef MyW As WallResults, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As DesignSection,
                                                        ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet, ByRef MyCPT As List(Of CptAnalysis.CptSounding), ByRef MyN As Integer, ByRef MySoils As List(Of Soil), ByRef MyST As Stage,
                                                        ByRef Borings As List(Of Boring))
             ' The CPT index must lie within the list, otherwise no CPT adjustment is made for this
@@ -88,7 +88,7 @@ Partial Module MOD_DeepCalculator
                 End If
             End If
         End Sub
-        Public Shared Sub SetUp_SoilSpringStrengthsCPTbase(ByRef MyW As WallResults, ByRef MyCPT As CptAnalysis.CptSounding, ByRef SL_EQ As Soil_Equations, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
+        Public Shared Sub SetUp_SoilSpringStrengthsCPTbase(ByRef MyW As WallResults, ByRef MyCPT As CptAnalysis.CptSounding, ByRef SL_EQ As SoilModule.SoilSample, ByRef IsRad As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                            ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyN As Integer, ByRef YgroundInit As Double, ByRef MySoils As List(Of Soil), ByRef MyST As Stage)
             ' Each node carries four springs: left I/J and right I/J. Left springs use SvL and
             ' right springs use SvR. Column 0 is the initial stress and column MyN is the current
@@ -108,8 +108,8 @@ Partial Module MOD_DeepCalculator
                 End If
             Next
         End Sub
-        Public Shared Sub Setup_SoilSpringStrengthCPT(ByRef YgroundInit As Double, ByRef MyEL As Double, ByRef MySP As MOD_SoilSpringDeepEX.SoilSpring, ByRef MyCPT As CptAnalysis.CptSounding, ByRef MyN As Integer,
-                                                      ByRef SL_EQ As Soil_Equations, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySVE As Double, ByRef IsRAD As Boolean,
+        Public Shared Sub Setup_SoilSpringStrengthCPT(ByRef YgroundInit As Double, ByRef MyEL As Double, ByRef MySP As SoilMath.SoilData2, ByRef MyCPT As CptAnalysis.CptSounding, ByRef MyN As Integer,
+                                                      ByRef SL_EQ As SoilModule.SoilSample, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySVE As Double, ByRef IsRAD As Boolean,
                                                       ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySVEcurrent As Double, ByRef MySoils As List(Of Soil), ByRef MyST As Stage)
             ' This is the depth below the initial ground level. For example, ground 12 and node 5
             ' give 7. The CPT is indexed by this depth, not by elevation.
@@ -280,7 +280,7 @@ Partial Module MOD_DeepCalculator
                 End If
             End If
         End Sub
-        Public Shared Sub SetUpClaySoilSpringC_ForSuSVE(ByRef S As MOD_SoilSpringDeepEX.SoilSpring, ByRef MyN As Integer, ByRef LF_Su As Double, ByRef SVE_0 As Double, ByRef MySoils As List(Of Soil),
+        Public Shared Sub SetUpClaySoilSpringC_ForSuSVE(ByRef S As SoilMath.SoilData2, ByRef MyN As Integer, ByRef LF_Su As Double, ByRef SVE_0 As Double, ByRef MySoils As List(Of Soil),
                                                         ByRef MyST As Stage, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' Inactive springs keep their strength for this stage.
             If S.IsActive(MyN) = False Then Exit Sub
@@ -318,7 +318,7 @@ Partial Module MOD_DeepCalculator
 
         Public Shared Sub SetUp_SoilSpringStandardProperties(ByRef MyB As Boring, ByRef MyW As WallResults, ByRef MyST As List(Of Stage), ByRef MyGWT As GroundWater,
                                                              ByRef MySoils As List(Of Soil), ByRef DS As DesignSection, ByRef CheckActivationsB As Boolean, ByRef Windex As Integer,
-                                                             ByRef UseCustomLineMode As Boolean, ByRef Winst As WallInstance, ByRef MyScratch As ScratchWriter, ByRef P3 As Project3D_Deep,
+                                                             ByRef UseCustomLineMode As Boolean, ByRef Winst As WallInstance, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As Project3D_Deep,
                                                              ByRef UserSoilCode1 As SoilCodeDefaults.SoilCodeSet)
 
             ' Springs come from the boring unless custom layer lines are used. Each path has its

@@ -4,7 +4,7 @@ Partial Module MOD_DeepCalculator
     ''' values. Any new array added to SoilSpring must be listed here, or it will keep its old
     ''' length.
     ''' </summary>
-    Public Sub Redim_SoilSpringStages(ByRef S As MOD_SoilSpringDeepEX.SoilSpring, ByRef n As Integer)
+    Public Sub Redim_SoilSpringStages(ByRef S As SoilMath.SoilData2, ByRef n As Integer)
         ReDim Preserve S.SoilType(n)
         ReDim Preserve S.InitialUndrained(n)
         ReDim Preserve S.SoilIndex(n)
@@ -324,7 +324,7 @@ Partial Module MOD_DeepCalculator
                                                                             ByRef UseCustomLineMode As Boolean,
                                                                             ByRef Windex As Integer,
                                                                             ByRef MyI As ProjectInfoHelper.ProjectInfo2,
-                                                                            ByRef MyScratch As MOD_ScratchWriter.ScratchWriter,
+                                                                            ByRef MyScratch As FileUtilities.LogFile,
                                                                             ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             ' Order is kept: water pressures, then vertical stresses, then spring activation, then
@@ -343,7 +343,7 @@ Partial Module MOD_DeepCalculator
                                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of MODsoils.Soil), _
                                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                                    ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByVal PlaceWaterPressuresFlowNet As Boolean, _
-                                                    ByRef MyScratch As MOD_ScratchWriter.ScratchWriter, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+                                                    ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
 
             Dim MyMsg As String

@@ -1,6 +1,6 @@
 Partial Module MOD_DesignSection
 
-    Public Sub DrawLayerSurface(ByRef target As Object, ByRef MyS As ModBorings.Surface, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, ByRef DS As DesignSection, ByRef MyFont As Font)
+    Public Sub DrawLayerSurface(ByRef target As Object, ByRef MyS As SurfaceLineModule.LabelSeries, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, ByRef DS As DesignSection, ByRef MyFont As Font)
         Dim MyX() As Double
         Dim MyY() As Double
         Dim i As Integer
@@ -18,7 +18,7 @@ Partial Module MOD_DesignSection
 
         MODgraphs.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
     End Sub
-    Public Sub DrawFillArea(ByRef g As Graphics, ByRef target As Object, MyS() As ModBorings.Surface, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, MyB As BoringHelpers.Boring, ByRef DS As DesignSection, ByRef MyFont As Font)
+    Public Sub DrawFillArea(ByRef g As Graphics, ByRef target As Object, MyS() As SurfaceLineModule.LabelSeries, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, MyB As BoringHelpers.Boring, ByRef DS As DesignSection, ByRef MyFont As Font)
 
         ' =================== INITIALIZE ===================
         Dim i As Integer
@@ -66,7 +66,7 @@ Partial Module MOD_DesignSection
     ''' Fills the zone between the stage's excavation line and the ground surface one segment at a
     ''' time. The inputs are only read; sorting and added points go into working copies.
     ''' </summary>
-    Public Sub DrawExcavationSurface(ByRef g As Graphics, ByRef target As Object, MyST As MOD_StageClass.Stage, MyS As ModBorings.Surface, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, MyBackFillColor As Color)
+    Public Sub DrawExcavationSurface(ByRef g As Graphics, ByRef target As Object, MyST As MOD_StageClass.Stage, MyS As SurfaceLineModule.LabelSeries, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, MyBackFillColor As Color)
         Dim i As Integer
         Dim k As Integer
         Dim iNT As Integer

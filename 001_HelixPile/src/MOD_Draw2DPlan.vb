@@ -13,7 +13,7 @@ Module MOD_Draw2DPlan
         Dim IsOpen As Boolean
     End Structure
     Public NODES() As NODE
-    Public NODES_VAR() As NODE_VAR
+    Public NODES_VAR() As GeometryHelpers.NodeWithLayers
     Public Perimeters3D() As Perimeter3D
     Public Frame3DisCalculated As Boolean
     Public D3_Levels() As Double
@@ -503,7 +503,7 @@ Module MOD_Draw2DPlan
     ''' Builds a rectangle between (X0, Y0) and (X1, Y1). Each node gets nS+1 Z levels, all set to
     ''' Z0.
     ''' </summary>
-    Public Sub SetDefault_NODES_VAR(ByRef NN() As NODE_VAR, ByRef X0 As Double, ByRef Y0 As Double, ByRef Z0 As Double, ByRef X1 As Double, ByRef Y1 As Double, ByVal nS As Integer)
+    Public Sub SetDefault_NODES_VAR(ByRef NN() As GeometryHelpers.NodeWithLayers, ByRef X0 As Double, ByRef Y0 As Double, ByRef Z0 As Double, ByRef X1 As Double, ByRef Y1 As Double, ByVal nS As Integer)
         Dim I As Integer
         ReDim NN(3)
         With NN(0)
@@ -542,7 +542,7 @@ Module MOD_Draw2DPlan
     ''' The default perimeter visits every node in array order with zero offset, for example four
     ''' entries for four nodes.
     ''' </summary>
-    Public Sub SetDefault_PER(ByRef P As Perimeter3D, ByRef NN() As NODE_VAR)
+    Public Sub SetDefault_PER(ByRef P As Perimeter3D, ByRef NN() As GeometryHelpers.NodeWithLayers)
         Dim I As Integer
         Dim nxy As Integer = NN.GetUpperBound(0)
         ReDim P.IsVAR(nxy), P.N1(nxy), P.OFF(nxy)
@@ -851,7 +851,7 @@ Module MOD_Draw2DPlan
         MyGRP.AddPath(GRP, False)
 
     End Sub
-    Public Sub DrawPlan_PerimeterSurface(ByRef g As Graphics, ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef MyColor As Color, ByRef MyOffset As Double)
+    Public Sub DrawPlan_PerimeterSurface(ByRef g As Graphics, ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As GeometryHelpers.NodeWithLayers, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef MyColor As Color, ByRef MyOffset As Double)
         Dim N As Integer
         N = PER.N1.GetUpperBound(0)
         Dim MyGRP As New Drawing2D.GraphicsPath
@@ -870,7 +870,7 @@ Module MOD_Draw2DPlan
     ''' GRP is always replaced by a new path, and the closing edge is added even for open
     ''' perimeters. On error, the path keeps only the edges built so far.
     ''' </summary>
-    Public Sub Perimeter3D_GenerateGraphicsPath(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef GRP As Drawing2D.GraphicsPath, ByRef MyOffset As Double)
+    Public Sub Perimeter3D_GenerateGraphicsPath(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As GeometryHelpers.NodeWithLayers, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLP As Double, ByRef GRP As Drawing2D.GraphicsPath, ByRef MyOffset As Double)
         Dim i As Integer
         Dim nxy As Integer = PER.N1.GetUpperBound(0)
         Dim XP(nxy) As Double
@@ -914,7 +914,7 @@ Module MOD_Draw2DPlan
     ''' Adds the closing edge only for closed perimeters. For example, a 30 x 30 square gives 120
     ''' when closed and 90 when open. On error, the sum reached so far is returned.
     ''' </summary>
-    Public Function Perimeter3D_ReturnLength(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef MyOffset As Double) As Double
+    Public Function Perimeter3D_ReturnLength(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As GeometryHelpers.NodeWithLayers, ByRef MyOffset As Double) As Double
         Dim I As Integer, N As Integer = PER.N1.GetUpperBound(0), MyL As Double
         Dim XP(N) As Double
         Dim YP(N) As Double
@@ -943,7 +943,7 @@ Module MOD_Draw2DPlan
         Return MyL
 
     End Function
-    Public Function Perimeter3D_IsClockWise(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR) As Boolean
+    Public Function Perimeter3D_IsClockWise(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As GeometryHelpers.NodeWithLayers) As Boolean
         Dim N As Integer
         Dim i As Integer, X As Double, Y As Double, Xplus1 As Double, Yplus1 As Double
         Dim myA As Double
@@ -999,7 +999,7 @@ Module MOD_Draw2DPlan
     ''' perimeter gets an extra point repeating the first, so the arrays hold N+2 entries. Any error
     ''' leaves the arrays as filled so far.
     ''' </summary>
-    Public Sub PassPerimeter3D_ToPoints(ByRef MyN As Integer, ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef XP() As Double, ByRef YP() As Double, ByRef ZP() As Double)
+    Public Sub PassPerimeter3D_ToPoints(ByRef MyN As Integer, ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As GeometryHelpers.NodeWithLayers, ByRef XP() As Double, ByRef YP() As Double, ByRef ZP() As Double)
         On Error GoTo L0
         Dim I As Integer, N As Integer = PER.N1.GetUpperBound(0)
         Dim N2 As Integer
@@ -1129,7 +1129,7 @@ L0:
             N.X = Math.Round(N.X, U.rL) : N.Y = Math.Round(N.Y, U.rL) : N.Z = Math.Round(N.Z, U.rL)
         End If
     End Sub
-    Public Sub NodeVAR_ModifyUnits(ByRef N As NODE_VAR, ByRef U As UnitConversion, ByRef DoRound As Boolean)
+    Public Sub NodeVAR_ModifyUnits(ByRef N As GeometryHelpers.NodeWithLayers, ByRef U As UnitConversion, ByRef DoRound As Boolean)
         Dim I As Integer
         N.X *= U.L : N.Y *= U.L
         If N.Z IsNot Nothing Then
@@ -1192,7 +1192,7 @@ L0:
     ''' Perimeters with no nodes, or with fewer than three, count every point as inside. The polygon
     ''' is closed by repeating the first node.
     ''' </summary>
-    Public Function PointIsWithinPerimeter(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As NODE_VAR, ByRef X As Double, ByRef Y As Double) As Boolean
+    Public Function PointIsWithinPerimeter(ByRef PER As Perimeter3D, ByRef NN() As NODE, ByRef NV() As GeometryHelpers.NodeWithLayers, ByRef X As Double, ByRef Y As Double) As Boolean
         Dim N As Integer
         Dim i As Integer
 

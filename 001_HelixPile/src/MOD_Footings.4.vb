@@ -375,7 +375,7 @@ Partial Module MOD_Footings
                 Next
             Next
         End Sub
-        Public Sub DrawRebar3D(ByRef R3 As Rebar3D, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyColor As System.Drawing.Color)
+        Public Sub DrawRebar3D(ByRef R3 As StripModel.PlacedRebar, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyColor As System.Drawing.Color)
             If R3.N.Count < 1 Then Exit Sub
 
             ' The bar diameter is converted to pixels and rounded to a whole width, at least 1 px,
@@ -399,7 +399,7 @@ Partial Module MOD_Footings
         ''' Needs at least two nodes, because the label is placed on the first segment N(0)-N(1). A
         ''' one-node bar passes the check above and then fails on index 1.
         ''' </summary>
-        Public Sub DrawRebar3Dname(ByRef R3 As Rebar3D, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As System.Drawing.Brush, offset As Integer)
+        Public Sub DrawRebar3Dname(ByRef R3 As StripModel.PlacedRebar, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyBrush As System.Drawing.Brush, offset As Integer)
             If R3.N.Count < 1 Then Exit Sub
 
             Dim PNT(R3.N.Count - 1) As PointF
@@ -488,7 +488,7 @@ Partial Module MOD_Footings
                 End Try
             End If
         End Sub
-        Public Sub DrawLinePath(ByRef R3 As LinePath, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyPEN As Pen)
+        Public Sub DrawLinePath(ByRef R3 As StripModel.PointPath, ByRef g As System.Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyPEN As Pen)
             If R3.PTS.Count < 1 Then Exit Sub
 
             Dim PNT(R3.PTS.Count - 1) As PointF

@@ -83,7 +83,7 @@ Partial Module MOD_Footings
         ''' Each bar becomes one round tube through its nodes in order, with r = R.D *
         ''' GeneralInfo.ConvDX. An empty list adds nothing.
         ''' </summary>
-        Public Sub updateRebarSet3D(ByRef L As List(Of MOD_SlabStrip.Rebar3D))
+        Public Sub updateRebarSet3D(ByRef L As List(Of StripModel.PlacedRebar))
             Dim r As Double
             For Each R0 In L
                 r = R0.R.D * GeneralInfo.ConvDX

@@ -82,7 +82,7 @@ Partial Module MOD_Footings
         Public pilegroupAnalysis As MOD_PyPileGroup.Pilegroup 'PyPile pilegroup object
         Public CapMeshResults As New List(Of DeformationPlotHelpers.DeformationPlot)
         Public CapMeshResultsDyn As New List(Of List(Of DeformationPlotHelpers.DeformationPlot))
-        Public soilMeshResults As New List(Of MOD_PileCapResults.SoilmeshResults)
+        Public soilMeshResults As New List(Of DeformationPlotHelpers.PileGraphicsData)
         Public UserPerimeter As New SurfaceLineModule.SurfaceLine
         Public MyAreaLoads As New List(Of MOD_AreaLoad.AreaLoad)
         Public MyLinearLoads As New List(Of LinearLoadModule.LinearLoad)
@@ -111,7 +111,7 @@ Partial Module MOD_Footings
         Public RAT_MAX_STR As Double = 0 'Max strength value (used for the plot)
         Public RAT_MAX_STR_MOMENT As Double = 0 'Max strength value for flexure
         Public RAT_MAX_STR_SHEAR As Double = 0 'Max strength for two way shear
-        Public PunchingResults As New MOD_SlabStrip.PunchingResultsHolder 'Punching shear results
+        Public PunchingResults As New StripModel.SummaryTableBuilder 'Punching shear results
         Public SteelMatIndex As Integer = 0 ' Only valid if footing is steel
         ' Perimeter walls
         Public UseSideWalls As Boolean = False
@@ -240,7 +240,7 @@ Partial Module MOD_Footings
         End If
         Return FX
     End Function
-    Sub Qy_footings(ByRef MyN As Integer, ByRef S As SlopeSurface, ByRef DS As MOD_DesignSection.DesignSection, ByRef F1 As List(Of Footing), ByRef y1 As Double, ByRef y2 As Double, ModifyToLinear As Boolean, ByRef LFP As Double, ByRef P3 As Project3D_Deep)
+    Sub Qy_footings(ByRef MyN As Integer, ByRef S As SlopeStability2.SlopeSurfaceData, ByRef DS As MOD_DesignSection.DesignSection, ByRef F1 As List(Of Footing), ByRef y1 As Double, ByRef y2 As Double, ModifyToLinear As Boolean, ByRef LFP As Double, ByRef P3 As Project3D_Deep)
         If F1.Count = 0 Then Exit Sub
         Dim i, J As Integer
         Dim UB As Integer = S.xs.GetUpperBound(0)

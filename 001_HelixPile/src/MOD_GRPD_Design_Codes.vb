@@ -16,7 +16,7 @@ Module MOD_GRPD_Design_Codes
             g.Add(G1)
         End Sub
         ' Section 9.7.3.4 page 9-150
-        Public Shared Function Return_Vf_LRFD(ByRef M As GFRP_Material, ByRef PHI_MAT As Double,
+        Public Shared Function Return_Vf_LRFD(ByRef M As MaterialLibrary.Laminate, ByRef PHI_MAT As Double,
                                               ByRef SEC As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal OptLookAtBot As Boolean,
                                               ByRef myxml As FormulaFormatting.FractionBuilder, ByVal TreatAsSlab As Boolean, ByRef Asw_Calc As Double) As Double
 
@@ -28,7 +28,7 @@ Module MOD_GRPD_Design_Codes
             Return Return_Vf_LRFD_DET(M, PHI_MAT, SEC, MyI, OptLookAtBot,
                                       myxml, dv, Asw, SEC.Rv, SEC.Sv)
         End Function
-        Public Shared Function Return_Vf_LRFD_DET(ByRef M As GFRP_Material, ByRef PHI_MAT As Double,
+        Public Shared Function Return_Vf_LRFD_DET(ByRef M As MaterialLibrary.Laminate, ByRef PHI_MAT As Double,
                                                   ByRef SEC As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByVal OptLookAtBot As Boolean,
                                                   ByRef myxml As FormulaFormatting.FractionBuilder, ByRef dv As Double, ByRef Av As Double,
                                                   ByRef Rv As Rebar, ByRef sv As Double) As Double
@@ -100,7 +100,7 @@ Module MOD_GRPD_Design_Codes
         ''' but scales Fy by the Ce passed in instead of PHI_MAT. Keep both in step when either rule
         ''' changes.
         ''' </summary>
-        Public Shared Function Return_ffv(ByRef M As GFRP_Material, ByRef Av As Double, ByRef Rv As Rebar, ByRef dv As Double, ByRef sv As Double,
+        Public Shared Function Return_ffv(ByRef M As MaterialLibrary.Laminate, ByRef Av As Double, ByRef Rv As Rebar, ByRef dv As Double, ByRef sv As Double,
                                           ByRef myxml As FormulaFormatting.FractionBuilder, ByRef Ce As Double, ByRef SEC As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             'ffv = (0.05 r.bent/Db + 0.3) f
@@ -281,7 +281,7 @@ Module MOD_GRPD_Design_Codes
         ' minimum temperature and shringage mesh
         ' Pavement design per 9.7.3.16.1-1
 
-        Public Shared Function MinShringageReinf(ByRef M As GFRP_Material, ByRef Rs As Rebar, ByRef IsInGround As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Shared Function MinShringageReinf(ByRef M As MaterialLibrary.Laminate, ByRef Rs As Rebar, ByRef IsInGround As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             ' Page 9-152
             ' Rs=min[max[3132/(E*Fy), 0.0014], 0.0036]
 
@@ -340,7 +340,7 @@ Module MOD_GRPD_Design_Codes
             ' For example, Db = 0.5 gives 1.5 in unit system 1.
             Return C.Rv.D + Min1
         End Function
-        Public Shared Function MinShearReinfArea(ByRef c As ConcreteSection, ByRef M As GFRP_Material, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Public Shared Function MinShearReinfArea(ByRef c As ConcreteSection, ByRef M As MaterialLibrary.Laminate, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'Af=max{(0.24*sqrt(f'c)*bw*s)/ffv), (0.05*bw*s)/ffv  ) 'in^2
             ' Pg 9-158
 

@@ -542,7 +542,7 @@ Module MOD_HelicalPileResults
         Public Pz_Group As New LoadAnalysis.LoadSeries
         Public Pz_Bearing_Group As New LoadAnalysis.LoadSeries
 
-        Public soilMeshResults As New List(Of MOD_PileCapResults.SoilmeshResults)
+        Public soilMeshResults As New List(Of DeformationPlotHelpers.PileGraphicsData)
         Public PYlateralSprings() As PYresponse
 
         Public Sub UpdateCorrelationControlPYlateral(ByRef LatR As LateralPileStagePYresults, ByRef CVP_PY As correlationControl.CorrelationValuePicker, ByRef MyN As Integer)

@@ -83,7 +83,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Function
 
 
-        Public Function AxialCapacityWithPileSTRcode_NH(ByRef SP As Helical_Pile, ByRef MyN As Integer, ByRef LoadType As Integer, ByRef C As PileResistanceSTR, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef OptCalcOnStressPoints As Boolean, ByRef RES As HelicalPileResults, ByRef HA As Helical_Analysis_Settings) As Double
+        Public Function AxialCapacityWithPileSTRcode_NH(ByRef SP As Helical_Pile, ByRef MyN As Integer, ByRef LoadType As Integer, ByRef C As BuildingCodeTables.CodeSet, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef OptCalcOnStressPoints As Boolean, ByRef RES As HelicalPileResults, ByRef HA As Helical_Analysis_Settings) As Double
             Dim Pcaps As New List(Of Double)
             Dim TmpCap As Double
             Dim Li As Double

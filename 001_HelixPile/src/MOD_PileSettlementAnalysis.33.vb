@@ -13,7 +13,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="MyXML">Xml file for results</param>
         ''' <returns>Allowable concrete or composite pile load</returns>
         Public Function AxialCapacityWithPileSTRcodeConcTimb(ByRef HA As Helical_Analysis_Settings, ByRef SP As Helical_Pile, ByRef LoadType As Integer,
-                                                             ByRef C As PileResistanceSTR, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef CSEC As ConcreteSection,
+                                                             ByRef C As BuildingCodeTables.CodeSet, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef CSEC As ConcreteSection,
                                                              ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef IsConfinedByRock As Boolean, Optional ByVal Atapered As Single = 0) As Double
             Dim Fy As Double
             Dim PreStrIsDesigning As Boolean = False 'no allowed for prestress only, all load resistance outside of prestress
@@ -287,7 +287,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Initial phase of method to calculate steel pile axial capacity - factor, area and alfa. It return Yield or Fail force
         ''' </summary>
-        Public Function AxialCapacityWithPileSTRcodeSteel(ByRef SP As Helical_Pile, ByRef LoadType As Integer, ByRef C As PileResistanceSTR, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
+        Public Function AxialCapacityWithPileSTRcodeSteel(ByRef SP As Helical_Pile, ByRef LoadType As Integer, ByRef C As BuildingCodeTables.CodeSet, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                           ByRef BM As SteelBeamXml.SteelBeamSection, ByRef OptBeamIsInt As Boolean,
                                                           ByRef MyXML As FormulaFormatting.FractionBuilder) As Double
 

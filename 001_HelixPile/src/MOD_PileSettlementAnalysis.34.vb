@@ -10,7 +10,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Function AxialCapacityWithPileSTRcodeSteel(ByRef SP As MOD_Helical.Helical_Pile,
                                                           ByRef LoadType As Integer,
-                                                          ByRef C As PileResistanceSTR,
+                                                          ByRef C As BuildingCodeTables.CodeSet,
                                                           ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                           ByRef BM As SteelBeamXml.SteelBeamSection,
                                                           ByRef OptBeamIsInt As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder,
@@ -229,7 +229,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub CalculatePcapOnStressPoints(ByRef STRP As MOD_HelicalPileResults.StressPoint,
                                            capVal As List(Of Double),
                                            ByRef LoadType As Integer,
-                                           ByRef C As PileResistanceSTR,
+                                           ByRef C As BuildingCodeTables.CodeSet,
                                            ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef SP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings)
 
 

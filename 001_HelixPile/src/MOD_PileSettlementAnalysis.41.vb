@@ -144,7 +144,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Next
             End Select
         End Sub
-        Public Sub PassPointLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef P As PileGroupFEM, ByRef FS_LL As Double)
+        Public Sub PassPointLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef P As PileSlabAnalysis.SlabPileModel, ByRef FS_LL As Double)
             Select Case F.LoadingMode
                 Case 0
                     Dim FX = F.Vx(iST) * FS_LL

@@ -382,7 +382,7 @@ myerror:
             dx = 0.1162 * Math.Log(dx) + 1
             Return (dx)
         End Function
-        Public Sub SetCriticalSummaryResults(ByRef P As MOD_PileCapResults.PileCapCriticalResults, ByRef RL As List(Of DeformationPlotHelpers.DeformationPlot))
+        Public Sub SetCriticalSummaryResults(ByRef P As DeformationPlotHelpers.AxialCapacityTotals, ByRef RL As List(Of DeformationPlotHelpers.DeformationPlot))
             ' ByRef means the caller's variable is replaced by this new instance. Every Max and
             ' Min starts from that instance's initial field values. An empty list leaves those
             ' values as they are.
@@ -412,7 +412,7 @@ myerror:
             Next
 
         End Sub
-        Public Shared Function GetPileCapCriticalSummary(ByRef FT As List(Of Footing)) As PileCapCriticalResults
+        Public Shared Function GetPileCapCriticalSummary(ByRef FT As List(Of Footing)) As DeformationPlotHelpers.AxialCapacityTotals
             Dim Pret As New PileCapCriticalResults
             For Each ft1 In FT
                 ' The footings' cap summaries are folded into one set of extremes in the same way.

@@ -270,7 +270,7 @@ Partial Module MOD_PileSettlementAnalysis
             Return False
         End Function
 
-        Public Sub PassWaveResultsToHelicalPileResults(ByRef MyN As Integer, ByRef WRES As MOD_HelicalPileResults.HelicalPileResults, ByRef WAVERES As WaveResult, ByRef LoadDirectionRadX As Double)
+        Public Sub PassWaveResultsToHelicalPileResults(ByRef MyN As Integer, ByRef WRES As MOD_HelicalPileResults.HelicalPileResults, ByRef WAVERES As DeformationPlotHelpers.PileRecord, ByRef LoadDirectionRadX As Double)
 
             ' This adds to uWaveX and uWaveY without clearing them first. Calling it twice for the
             ' same stage doubles the wave load.
@@ -297,7 +297,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
         Public Sub PassWaveResultsToHelicalPileResultsStopAtVerticalStressGreaterThanZero(ByRef MyN As Integer, ByRef WRES As MOD_HelicalPileResults.HelicalPileResults,
-                                                                                          ByRef WAVERES As WaveResult, ByRef LoadDirectionRadX As Double,
+                                                                                          ByRef WAVERES As DeformationPlotHelpers.PileRecord, ByRef LoadDirectionRadX As Double,
                                                                                           UseMaxElevation As Boolean, ByRef MaxEL As Double)
 
             Dim iUp As Integer = WRES.StressPoints(MyN).uWaveX.GetUpperBound(0)

@@ -22,7 +22,7 @@ Partial Module MOD_Seismic
                                                   ByRef MySoils As List(Of Soil),
                                                   ByRef OptRecordXML As Boolean,
                                                   ByRef MyXML As FormulaFormatting.FractionBuilder,
-                                                  ByRef MyScratch As ScratchWriter,
+                                                  ByRef MyScratch As FileUtilities.LogFile,
                                                   ByRef P3 As Project3D_Deep)
             '=================================================
             '   beta version!!!  for ver 5.1
@@ -77,7 +77,7 @@ Partial Module MOD_Seismic
                                             ByRef tempECHO As String, ByVal PassSeismicToStageB As Boolean,
                                                 ByRef DS As DesignSection, ByRef UseCustomLineMode As Boolean, ByRef MySoils As List(Of Soil),
                                                 ByRef MySpaceS As String,
-                                            ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyScratch As ScratchWriter, ByRef P3 As Project3D_Deep)
+                                            ByRef OptRecordXML As Boolean, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As Project3D_Deep)
             '=================================================
             '   beta version!!!  for ver 5.1
             ' *** Python Version Ready

@@ -362,10 +362,10 @@ Module MOD_WallResults
         Public DXmin As Double
         Public iST_DXmax As Integer
         Public iST_DXmin As Integer
-        Public SpLI() As SoilSpring
-        Public SpLJ() As SoilSpring
-        Public SpRI() As SoilSpring
-        Public SpRJ() As SoilSpring
+        Public SpLI() As SoilMath.SoilData2
+        Public SpLJ() As SoilMath.SoilData2
+        Public SpRI() As SoilMath.SoilData2
+        Public SpRJ() As SoilMath.SoilData2
         Public EIeff(,) As Double
         Public dx(,) As Double, dz(,) As Double, dxSlave(,) As Double '//1 st index Nd goes from top tobottom exc goes from first to last
         Public an(,) As Double

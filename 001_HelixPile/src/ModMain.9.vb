@@ -449,7 +449,7 @@ Partial Module ModMain
         Return InitVal
     End Function
 
-    Public Sub AdjustForSoilSpringSuProfiles(ByRef SP As MOD_SoilSpringDeepEX.SoilSpring, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef LF_SU As Double)
+    Public Sub AdjustForSoilSpringSuProfiles(ByRef SP As SoilMath.SoilData2, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef LF_SU As Double)
         If DS.SuProfileTags.Count = 0 Then Exit Sub
         If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Exit Sub
         For Each t In DS.SuProfileTags

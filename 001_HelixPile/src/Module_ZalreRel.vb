@@ -32,7 +32,7 @@ Partial Public Class DesignSection
     Public Stages() As MOD_StageClass.Stage 'Stages to analyze
     Public UseRightWall As Boolean
     Public UseSprings As Boolean
-    Public Surfaces() As ModBorings.Surface 'Surface of soil to analyze
+    Public Surfaces() As SurfaceLineModule.LabelSeries 'Surface of soil to analyze
     Public MySteelCode As Integer           'Code used by supports (MOD_SoilCodes.GeneralCodeModes(iCode)
     Public MySupportSteelCodeALL As Integer     'Considers all loading conditions
     Public MySupportSteelCodeULT As Integer     'Considers only ultimate loading conditions

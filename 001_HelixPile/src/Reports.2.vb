@@ -681,7 +681,7 @@ nextDS:
     ''' <summary>
     ''' Makes sure a default template exists before the all-sections quick summary is built.
     ''' </summary>
-    Public Function createQuickSummaryAllDSReport(ByRef rep As MOD_Reports.PrintReport) As DevExpress.XtraReports.UI.XtraReport
+    Public Function createQuickSummaryAllDSReport(ByRef rep As ReportPrinting.ReportData) As DevExpress.XtraReports.UI.XtraReport
         ' define templates
         If FRM_Reports.defaultTemplate Is Nothing Then FRM_Reports.defaultTemplate = New ReportTemplate
 
@@ -696,7 +696,7 @@ nextDS:
     ''' Makes sure a default template exists, then builds the quick summary for one design section
     ''' with diagrams always included.
     ''' </summary>
-    Public Function createQuickSummaryReport(dsIndex As Integer, ByRef rep As MOD_Reports.PrintReport, withSketch As Boolean) As DevExpress.XtraReports.UI.XtraReport
+    Public Function createQuickSummaryReport(dsIndex As Integer, ByRef rep As ReportPrinting.ReportData, withSketch As Boolean) As DevExpress.XtraReports.UI.XtraReport
         ' define templates
         If FRM_Reports.defaultTemplate Is Nothing Then FRM_Reports.defaultTemplate = New ReportTemplate
 
@@ -712,7 +712,7 @@ nextDS:
     ''' Builds the all-sections report from the default template, creating that template first if it
     ''' does not exist yet.
     ''' </summary>
-    Public Function createAllSectionsReport(ByRef rep As MOD_Reports.PrintReport, OptionIncludeWallElementsB As Boolean) As DevExpress.XtraReports.UI.XtraReport
+    Public Function createAllSectionsReport(ByRef rep As ReportPrinting.ReportData, OptionIncludeWallElementsB As Boolean) As DevExpress.XtraReports.UI.XtraReport
         ' define templates
         If FRM_Reports.defaultTemplate Is Nothing Then FRM_Reports.defaultTemplate = New ReportTemplate
 

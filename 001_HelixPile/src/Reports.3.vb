@@ -667,7 +667,7 @@ Partial Module Reports
     '''  create Local Report From a Template
     ''' </summary>
     ''' <returns></returns>
-    Public Function createSectionReport(dsIndex As Integer, ByRef rep As MOD_Reports.PrintReport, OptionIncludeWallElementsB As Boolean) As XtraReport
+    Public Function createSectionReport(dsIndex As Integer, ByRef rep As ReportPrinting.ReportData, OptionIncludeWallElementsB As Boolean) As XtraReport
         ' Creates the default template on first use, so callers need no template of their own.
         If FRM_Reports.defaultTemplate Is Nothing Then
             FRM_Reports.defaultTemplate = New ReportTemplate

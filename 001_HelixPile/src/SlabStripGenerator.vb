@@ -1725,7 +1725,7 @@ Module MOD_SlabStripGenerator
 
             Next
         End Sub
-        Public Shared Sub TrimRebarBar3DInteresected(ByRef xp() As Double, ByRef yp() As Double, ByRef R3 As Rebar3D)
+        Public Shared Sub TrimRebarBar3DInteresected(ByRef xp() As Double, ByRef yp() As Double, ByRef R3 As StripModel.PlacedRebar)
             Dim xt() As Double
             Dim yt() As Double
             ' Only the first two nodes are trimmed, and the bar needs at least two.
