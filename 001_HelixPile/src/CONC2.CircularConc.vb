@@ -526,7 +526,7 @@ Friend Class ConcreteOctaSec
     ''' DetailedSectionYY.
     ''' </summary>
     Public Sub ParametrizationConcreteDetailedSection(ByVal ConcCodeIndex)
-        DetailedSection = New ConcreteDetailedSection
+        DetailedSection = New SectionAnalysis.SectionState
         Dim phi_bar As Double = GFRP_DesignCode.Return_PHI_MAT()
         SectionConcreteSection.SetFcFy(Concrete, RebarSteel)
 
@@ -540,7 +540,7 @@ Friend Class ConcreteOctaSec
 
         SectionConcreteSectionYY.SetFcFy(Concrete, RebarSteel)
         SectionConcreteSectionYY.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
-        DetailedSectionYY = New ConcreteDetailedSection
+        DetailedSectionYY = New SectionAnalysis.SectionState
         DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, PI / 2, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
         DetailedSectionYY.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), phi_bar, Project3D.GeneralInfo, , True, PI / 2)
 

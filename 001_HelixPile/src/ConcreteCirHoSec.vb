@@ -397,7 +397,7 @@ Friend Class ConcreteCirHoSec
         concretesection.PRS.Copy(PRS)
     End Sub
     Public Sub ParametrizationConcreteDetailedSection(ByVal ConcCodeIndex)
-        DetailedSection = New ConcreteDetailedSection
+        DetailedSection = New SectionAnalysis.SectionState
         ' Design strengths must be set before SetFromConcreteSection. Both detailed sections are
         ' built from SectionConcreteSection, so run ParametrizationConcreteSection first when
         ' fields change.
@@ -414,7 +414,7 @@ Friend Class ConcreteCirHoSec
         SectionConcreteSectionYY.SetFcFy(Concrete, RebarSteel)
         SectionConcreteSectionYY.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
 
-        DetailedSectionYY = New ConcreteDetailedSection
+        DetailedSectionYY = New SectionAnalysis.SectionState
         DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, Math.PI / 2.0, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
         DetailedSectionYY.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), phiMAT, Project3D.GeneralInfo, , True, Math.PI / 2.0)
 

@@ -691,7 +691,7 @@ Friend Class ConcreteCirSec
     ''' </summary>
     Public Sub ParametrizationConcreteDetailedSection(ByVal ConcCodeIndex As Object)
 
-        DetailedSection = New ConcreteDetailedSection
+        DetailedSection = New SectionAnalysis.SectionState
         Dim PHIc As Double
         Dim NSteels As Boolean
         PHIc = GFRP_DesignCode.Return_PHI_MAT(True, True)
@@ -707,7 +707,7 @@ Friend Class ConcreteCirSec
         SectionConcreteSectionYY.SetFcFy(Concrete, RebarSteel)
 
         SectionConcreteSectionYY.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
-        DetailedSectionYY = New ConcreteDetailedSection
+        DetailedSectionYY = New SectionAnalysis.SectionState
 
         DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, Math.PI / 2, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
 
@@ -1204,7 +1204,7 @@ Friend Class ConcreteCirSec
             Dim nosb As Integer = PositionedBeams.Count
 
             For bten As Integer = 1 To nosb
-                Dim beam As SteelBeam = PositionedBeams(bten - 1).BM
+                Dim beam As SteelBeamXml.SteelBeamSection = PositionedBeams(bten - 1).BM
                 'steel 
                 Dim steelMatB As New steel01
                 steelMatB.id = materialId + 2 + bten

@@ -671,7 +671,7 @@ Friend Class ConcreteRecSec
     Public Sub ParametrizationConcreteDetailedSection(ConcCodeIndex)
 
         Dim Phi As Double
-        DetailedSection = New ConcreteDetailedSection
+        DetailedSection = New SectionAnalysis.SectionState
         Phi = GFRP_DesignCode.Return_PHI_MAT(True, True)
         ' Design strengths must be set on the section before the detailed section and envelope are
         ' generated from it.
@@ -686,7 +686,7 @@ Friend Class ConcreteRecSec
         SectionConcreteSection.Copy(SectionConcreteSectionYY)
         SectionConcreteSectionYY.SetFcFy(Concrete, RebarSteel)
         SectionConcreteSectionYY.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
-        DetailedSectionYY = New ConcreteDetailedSection
+        DetailedSectionYY = New SectionAnalysis.SectionState
         DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, Pi / 2, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
         DetailedSectionYY.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), Phi, Project3D.GeneralInfo, False, True, Pi / 2)
         'end
@@ -1023,7 +1023,7 @@ Friend Class ConcreteRecSec
 
         If Me.hasSteelBeams Then
             For ib = 1 To PositionedBeams.Count
-                Dim sB As SteelBeam = PositionedBeams(ib - 1).BM
+                Dim sB As SteelBeamXml.SteelBeamSection = PositionedBeams(ib - 1).BM
 
                 Dim ConfstDetailingsteel_ As New steel01
                 ' Beam materials start after the three fixed ids. A beam whose Type matches none

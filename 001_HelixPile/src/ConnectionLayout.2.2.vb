@@ -261,7 +261,7 @@ Partial Module ConnectionLayout
             If withRecommend Then
                 SetRecommendedWelds(conn, strutItem, relativeAngle, mainModel)
             Else
-                For Each strutWeldItem As Global.SteelConnection.Weld In conn.StrutWelds
+                For Each strutWeldItem As Global.HelixPile.SteelConnection.Weld In conn.StrutWelds
                     AdjustWeldLength(strutItem, strutWeldItem, relativeAngle, conn, mainModel)
                 Next
             End If
@@ -310,7 +310,7 @@ Partial Module ConnectionLayout
                 bottomInner.Z = bottomZ
                 bottomOuter.Z = bottomZ
                 If k * BinaryResources.GetInt(3) > lastIndex Then
-                    Dim topPlate As New Global.SteelConnection.StiffenerPlate With {.T = plateThickness, .Weld = stiffenerWeld, .Width = plateWidth, .Height = plateHeight}
+                    Dim topPlate As New Global.HelixPile.SteelConnection.StiffenerPlate With {.T = plateThickness, .Weld = stiffenerWeld, .Width = plateWidth, .Height = plateHeight}
                     topPlate.Name = TextDecoder.Decode("", 63096) & CStr(k + BinaryResources.GetInt(0)) & TextDecoder.Decode("", 62818)
                     topPlate.N1.X = topInner.X
                     topPlate.N1.Y = topInner.Y
@@ -318,7 +318,7 @@ Partial Module ConnectionLayout
                     topPlate.N2.X = topOuter.X
                     topPlate.N2.Y = topOuter.Y
                     topPlate.N2.Z = topOuter.Z
-                    Dim bottomPlate As New Global.SteelConnection.StiffenerPlate With {.T = plateThickness, .Weld = stiffenerWeld, .Width = plateWidth, .Height = plateHeight}
+                    Dim bottomPlate As New Global.HelixPile.SteelConnection.StiffenerPlate With {.T = plateThickness, .Weld = stiffenerWeld, .Width = plateWidth, .Height = plateHeight}
                     bottomPlate.Name = TextDecoder.Decode("", 63096) & CStr(k + BinaryResources.GetInt(0)) & TextDecoder.Decode("", 60798)
                     bottomPlate.N1.X = topInner.X
                     bottomPlate.N1.Y = topInner.Y
@@ -333,14 +333,14 @@ Partial Module ConnectionLayout
                     conn.Stiffeners.Add(bottomPlate)
                 Else
                     Dim plateIndex As Integer = k * BinaryResources.GetInt(3)
-                    Dim topPlate As Global.SteelConnection.StiffenerPlate = conn.Stiffeners(plateIndex)
+                    Dim topPlate As Global.HelixPile.SteelConnection.StiffenerPlate = conn.Stiffeners(plateIndex)
                     topPlate.N1.X = topInner.X
                     topPlate.N1.Y = topInner.Y
                     topPlate.N1.Z = topInner.Z
                     topPlate.N2.X = topOuter.X
                     topPlate.N2.Y = topOuter.Y
                     topPlate.N2.Z = topOuter.Z
-                    Dim bottomPlate As Global.SteelConnection.StiffenerPlate = conn.Stiffeners(plateIndex + BinaryResources.GetInt(0))
+                    Dim bottomPlate As Global.HelixPile.SteelConnection.StiffenerPlate = conn.Stiffeners(plateIndex + BinaryResources.GetInt(0))
                     bottomPlate.LocationType = BinaryResources.GetInt(0)
                     bottomPlate.N1.X = topInner.X
                     bottomPlate.N1.Y = topInner.Y

@@ -21,10 +21,10 @@ Partial Module ConnectionLayout
             w.WriteElementString("AngHOR", AngHOR)
             w.WriteElementString("AngVER", AngVER)
             w.WriteElementString("ConnectorWeld", ConnectorWeld)
-            Global.SteelConnection.Weld.WriteList(w, BasePlateWelds, "BASE_PLATE_WELDS")
-            Global.SteelConnection.Weld.WriteList(w, StrutWelds, "STRUT_WELDS")
-            Global.SteelConnection.Weld.WriteList(w, ConnectorWelds, "ConnectorWelds")
-            Global.SteelConnection.StiffenerPlate.WriteList(w, Stiffeners, "STIFFENERS")
+            Global.HelixPile.SteelConnection.Weld.WriteList(w, BasePlateWelds, "BASE_PLATE_WELDS")
+            Global.HelixPile.SteelConnection.Weld.WriteList(w, StrutWelds, "STRUT_WELDS")
+            Global.HelixPile.SteelConnection.Weld.WriteList(w, ConnectorWelds, "ConnectorWelds")
+            Global.HelixPile.SteelConnection.StiffenerPlate.WriteList(w, Stiffeners, "STIFFENERS")
             w.WriteElementString("Connection", ConnectionBeamType)
             SteelBeamXml.WriteSteelBeamToXML(Beam, w, "STUD")
             w.WriteElementString("CoverPlate", CoverPlateTag)
@@ -47,13 +47,13 @@ Partial Module ConnectionLayout
                     Case "BasePlateWeld" : BasePlateWeld = xN.InnerText
                     Case "AngHOR" : AngHOR = xN.InnerText
                     Case "AngVER" : AngVER = xN.InnerText
-                    Case "BASE_PLATE_WELDS" : Global.SteelConnection.Weld.ReadList(xN.ChildNodes, BasePlateWelds)
-                    Case "STRUT_WELDS" : Global.SteelConnection.Weld.ReadList(xN.ChildNodes, StrutWelds)
-                    Case "STIFFENERS" : Global.SteelConnection.StiffenerPlate.ReadList(xN.ChildNodes, Stiffeners)
+                    Case "BASE_PLATE_WELDS" : Global.HelixPile.SteelConnection.Weld.ReadList(xN.ChildNodes, BasePlateWelds)
+                    Case "STRUT_WELDS" : Global.HelixPile.SteelConnection.Weld.ReadList(xN.ChildNodes, StrutWelds)
+                    Case "STIFFENERS" : Global.HelixPile.SteelConnection.StiffenerPlate.ReadList(xN.ChildNodes, Stiffeners)
                     Case "Connection" : ConnectionBeamType = xN.InnerText
                     Case "STUD" : SteelBeamXml.ReadSteelBeamFromXML(Beam, xN)
                     Case "ConnectorWeld" : ConnectorWeld = xN.InnerText
-                    Case "ConnectorWelds" : Global.SteelConnection.Weld.ReadList(xN.ChildNodes, ConnectorWelds)
+                    Case "ConnectorWelds" : Global.HelixPile.SteelConnection.Weld.ReadList(xN.ChildNodes, ConnectorWelds)
                     Case "Stub_L" : Stub_L = xN.InnerText
                     Case "Stub_C" : Stub_C = xN.InnerText
                     Case "CoverPlate" : CoverPlateTag = xN.InnerText

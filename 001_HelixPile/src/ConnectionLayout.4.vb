@@ -122,7 +122,7 @@ Partial Module ConnectionLayout
                 ci = ci + BinaryResources.GetInt(0)
                 T(BinaryResources.GetInt(1), ci) = (ci)
                 T(BinaryResources.GetInt(0), ci) = Math.Round(W.L, UN.Alignment)
-                T(BinaryResources.GetInt(3), ci) = (Global.SteelConnection.Weld.LocationDescription(W.SideIndex))
+                T(BinaryResources.GetInt(3), ci) = (Global.HelixPile.SteelConnection.Weld.LocationDescription(W.SideIndex))
             Next
             Return T
         End Function
@@ -219,14 +219,14 @@ Partial Module ConnectionLayout
         Public Sub AddOrAdjustMatchingBasePlateWeld(ByRef Length As Double, ByRef SideIndex As Integer, ByVal Clear As Boolean)
             If IncludesBasePlateWeldOnSide(SideIndex) = False Then
                 If Clear Then BasePlateWelds.Clear()
-                Dim W As New Global.SteelConnection.Weld
+                Dim W As New Global.HelixPile.SteelConnection.Weld
                 W.Use = 1
                 W.Throat = BaseWeld
                 W.L = Length
                 W.SideIndex = SideIndex
                 BasePlateWelds.Add(W)
             Else
-                Dim Szw As Global.SteelConnection.Weld = ReturnMatchingBasePlateWeld(SideIndex)
+                Dim Szw As Global.HelixPile.SteelConnection.Weld = ReturnMatchingBasePlateWeld(SideIndex)
                 Szw.Use = 1
                 Szw.L = Length
                 Szw.SideIndex = SideIndex
@@ -318,7 +318,7 @@ Partial Module ConnectionLayout
 
         End Function
         Public Sub TransposeAndRotate(ByRef OriginTranslationXMod As Double, ByRef OriginTranslationYMod As Double, ByRef BasePoint As NodeTools.Node, ByRef Angle As Double)
-            For Each sa As Global.SteelConnection.StiffenerPlate In Stiffeners
+            For Each sa As Global.HelixPile.SteelConnection.StiffenerPlate In Stiffeners
                 GeometryHelpers.Rotate_Coordinates(sa.N1.X, sa.N1.Y, BasePoint.X, BasePoint.Y, Angle)
                 GeometryHelpers.Rotate_Coordinates(sa.N2.X, sa.N2.Y, BasePoint.X, BasePoint.Y, Angle)
                 sa.N1.X += OriginTranslationXMod
@@ -333,14 +333,14 @@ Partial Module ConnectionLayout
             Next
 
 
-            For Each WL As Global.SteelConnection.Weld In StrutWelds
+            For Each WL As Global.HelixPile.SteelConnection.Weld In StrutWelds
                 For Each Pts As SlabReinforcement.SlabPoint In WL.Path
                     GeometryHelpers.Rotate_Coordinates(Pts.X, Pts.Y, BasePoint.X, BasePoint.Y, Angle)
                     Pts.X += OriginTranslationXMod
                     Pts.Y += OriginTranslationYMod
                 Next
             Next
-            For Each WL As Global.SteelConnection.Weld In ConnectorWelds
+            For Each WL As Global.HelixPile.SteelConnection.Weld In ConnectorWelds
                 For Each Pts As SlabReinforcement.SlabPoint In WL.Path
                     GeometryHelpers.Rotate_Coordinates(Pts.X, Pts.Y, BasePoint.X, BasePoint.Y, Angle)
                     Pts.X += OriginTranslationXMod
@@ -348,7 +348,7 @@ Partial Module ConnectionLayout
                 Next
             Next
             'Transpose Base Plate Welds
-            For Each WL As Global.SteelConnection.Weld In BasePlateWelds
+            For Each WL As Global.HelixPile.SteelConnection.Weld In BasePlateWelds
                 For Each Pts As SlabReinforcement.SlabPoint In WL.Path
                     GeometryHelpers.Rotate_Coordinates(Pts.X, Pts.Y, BasePoint.X, BasePoint.Y, Angle)
                     Pts.X += OriginTranslationXMod

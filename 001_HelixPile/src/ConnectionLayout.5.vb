@@ -24,7 +24,7 @@ Partial Module ConnectionLayout
                 If n_SP.BM.Type = SteelSectionType.CHS Then
                     Hei = BinaryResources.GetDouble(17) * Hei
                 End If
-                For Each M_Stif As Global.SteelConnection.StiffenerPlate In Stiffeners
+                For Each M_Stif As Global.HelixPile.SteelConnection.StiffenerPlate In Stiffeners
                     M_Stif.Width = Wi
                     M_Stif.Height = Hei
                 Next

@@ -12,7 +12,7 @@ Partial Module ConnectionLayout
 
             ' Paths are cleared first because every case below appends with Path.Add. Without the
             ' clear, calling this again would stack new points onto old ones.
-            For Each item As Global.SteelConnection.Weld In sup.StrutWelds
+            For Each item As Global.HelixPile.SteelConnection.Weld In sup.StrutWelds
                 item.Path.Clear()
             Next
             Select Case sp.StrutSectionType
@@ -40,7 +40,7 @@ Partial Module ConnectionLayout
                                 ' thicknesses, stretched the same way as h. Only cases 9 and 11
                                 ' use it.
                                 Dim ha As Double = (spB.D - BinaryResources.GetDouble(11) * spB.tf) / Math.Abs(Math.Cos(SPAng)) * OnePer.Span
-                                For Each Leg As Global.SteelConnection.Weld In sup.StrutWelds
+                                For Each Leg As Global.HelixPile.SteelConnection.Weld In sup.StrutWelds
                                     ' The throat is split into an X offset t and a Y offset tv. t
                                     ' uses |cos|, so it never goes negative, while tv keeps the
                                     ' sign of sin(SPAng). For example, Throat = 8, cos = 0.8, sin
@@ -106,7 +106,7 @@ Partial Module ConnectionLayout
                                 ' For non-flat sections the end weld spans the flange width bf,
                                 ' not the depth D, stretched by the same |cos| factor.
                                 Dim LFlange As Double = spB.bf / Math.Abs(Math.Cos(SPAng)) * OnePer.Span
-                                For Each Leg As Global.SteelConnection.Weld In sup.StrutWelds
+                                For Each Leg As Global.HelixPile.SteelConnection.Weld In sup.StrutWelds
                                     Dim t As Double = Leg.Throat * Math.Abs(Math.Cos(SPAng)) * OnePer.Span
                                     Dim tv As Double = Leg.Throat * Math.Sin(SPAng) * OnePer.Span
                                     Select Case Leg.SideIndex
@@ -144,7 +144,7 @@ Partial Module ConnectionLayout
                             ' This section type uses only the SideIndex 0 leg, sized on D. Every
                             ' other leg keeps an empty path.
                             Dim LFlange As Double = spB.D / Math.Abs(Math.Cos(SPAng)) * OnePer.Span
-                            For Each Leg As Global.SteelConnection.Weld In sup.StrutWelds
+                            For Each Leg As Global.HelixPile.SteelConnection.Weld In sup.StrutWelds
                                 If Leg.SideIndex = 0 Then
                                     Dim d1 = LFlange + BinaryResources.GetDouble(11) * Leg.Throat * OnePer.Span
                                     Dim t As Double = Leg.Throat * Math.Abs(Math.Cos(SPAng)) * OnePer.Span
@@ -160,7 +160,7 @@ Partial Module ConnectionLayout
                                 ' Unlike types 0 and 6, the flat branch here sizes on D and the
                                 ' non-flat branch on bf. Neither applies a flange deduction.
                                 Dim d1 = spB.D / Math.Abs(Math.Cos(SPAng)) * OnePer.Span
-                                For Each Leg As Global.SteelConnection.Weld In sup.StrutWelds
+                                For Each Leg As Global.HelixPile.SteelConnection.Weld In sup.StrutWelds
                                     Dim t As Double = Leg.Throat * Math.Abs(Math.Cos(SPAng)) * OnePer.Span
                                     Dim tv As Double = Leg.Throat * Math.Sin(SPAng) * OnePer.Span
                                     Select Case Leg.SideIndex
@@ -200,7 +200,7 @@ Partial Module ConnectionLayout
                                 ' Here d1 is the stretched flange width, and d2 is d1 widened by
                                 ' BinaryResources.GetDouble(11) throats for the end points.
                                 Dim d1 = spB.bf / Math.Abs(Math.Cos(SPAng)) * OnePer.Span
-                                For Each Leg As Global.SteelConnection.Weld In sup.StrutWelds
+                                For Each Leg As Global.HelixPile.SteelConnection.Weld In sup.StrutWelds
                                     Dim t As Double = Leg.Throat * Math.Abs(Math.Cos(SPAng)) * OnePer.Span
                                     Dim tv As Double = Leg.Throat * Math.Sin(SPAng) * OnePer.Span
                                     Select Case Leg.SideIndex
@@ -241,7 +241,7 @@ Partial Module ConnectionLayout
             ' This subtracts BinaryResources.GetDouble(12) from the incoming angle, and the result
             ' is the rotation applied to every strut weld.
             Dim Displace As Double = DistanceFromStart - BinaryResources.GetDouble(12)
-            For Each weld As Global.SteelConnection.Weld In sup.StrutWelds
+            For Each weld As Global.HelixPile.SteelConnection.Weld In sup.StrutWelds
                 ' Paths at or below BinaryResources.GetInt(1) points are skipped, which includes
                 ' legs that no case filled.
                 If weld.Path.Count > BinaryResources.GetInt(1) Then
@@ -283,7 +283,7 @@ Partial Module ConnectionLayout
                     d1.Add(New SlabReinforcement.SlabPoint With {.X = BinaryResources.GetDouble(8), .Y = ha, .Z = tv})
                     d1.Add(New SlabReinforcement.SlabPoint With {.X = L1, .Y = ha, .Z = tv})
                     d1.Add(New SlabReinforcement.SlabPoint With {.X = L1, .Y = h, .Z = tv})
-                    Dim W1 As New Global.SteelConnection.Weld
+                    Dim W1 As New Global.HelixPile.SteelConnection.Weld
                     W1.Path.AddRange(d1)
 
                     ' d2 mirrors d1 to negative Y, and d4 mirrors d3 the same way, so the four
@@ -293,7 +293,7 @@ Partial Module ConnectionLayout
                     d2.Add(New SlabReinforcement.SlabPoint With {.X = BinaryResources.GetDouble(8), .Y = -ha, .Z = tv})
                     d2.Add(New SlabReinforcement.SlabPoint With {.X = L1, .Y = -ha, .Z = tv})
                     d2.Add(New SlabReinforcement.SlabPoint With {.X = L1, .Y = -h, .Z = tv})
-                    Dim W2 As New Global.SteelConnection.Weld
+                    Dim W2 As New Global.HelixPile.SteelConnection.Weld
                     W2.Path.AddRange(d2)
 
                     Dim d3 As New List(Of SlabReinforcement.SlabPoint)
@@ -301,7 +301,7 @@ Partial Module ConnectionLayout
                     d3.Add(New SlabReinforcement.SlabPoint With {.X = BinaryResources.GetDouble(8), .Y = ha, .Z = -tv})
                     d3.Add(New SlabReinforcement.SlabPoint With {.X = L1, .Y = ha, .Z = -tv})
                     d3.Add(New SlabReinforcement.SlabPoint With {.X = L1, .Y = h, .Z = -tv})
-                    Dim W3 As New Global.SteelConnection.Weld
+                    Dim W3 As New Global.HelixPile.SteelConnection.Weld
                     W3.Path.AddRange(d3)
 
                     Dim d4 As New List(Of SlabReinforcement.SlabPoint)
@@ -309,7 +309,7 @@ Partial Module ConnectionLayout
                     d4.Add(New SlabReinforcement.SlabPoint With {.X = BinaryResources.GetDouble(8), .Y = -ha, .Z = -tv})
                     d4.Add(New SlabReinforcement.SlabPoint With {.X = L1, .Y = -ha, .Z = -tv})
                     d4.Add(New SlabReinforcement.SlabPoint With {.X = L1, .Y = -h, .Z = -tv})
-                    Dim W4 As New Global.SteelConnection.Weld
+                    Dim W4 As New Global.HelixPile.SteelConnection.Weld
                     W4.Path.AddRange(d4)
                     ' All four welds are added before placement. The loops below rotate and move
                     ' whatever ConnectorWelds holds.

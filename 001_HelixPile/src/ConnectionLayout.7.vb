@@ -37,7 +37,7 @@ Partial Module ConnectionLayout
             Dim StartOrEnd As Integer = -1
             If v2wPlate.Width < WaleWidth Then StartOrEnd = 1
 
-            For Each W As Global.SteelConnection.Weld In Conn.BasePlateWelds
+            For Each W As Global.HelixPile.SteelConnection.Weld In Conn.BasePlateWelds
                 W.Throat = Conn.BasePlateWeld
                 Select Case W.SideIndex
                     Case 1 'Front (External) Weld
@@ -79,7 +79,7 @@ Partial Module ConnectionLayout
 
             'Move Base Welds to the right place
             Dim A0 As Double = AngleToRotate
-            For Each W As Global.SteelConnection.Weld In Conn.BasePlateWelds
+            For Each W As Global.HelixPile.SteelConnection.Weld In Conn.BasePlateWelds
                 W.Throat = Conn.BasePlateWeld
                 If W.Path.Count > 0 Then
                     GeometryHelpers.Rotate_CoordinatesMult(W.Path, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), A0)
@@ -321,9 +321,9 @@ Partial Module ConnectionLayout
 
                 Dim LastStiffenerIndex As Integer = WWC.Stiffeners.Count - 1
                 For i As Integer = 0 To 3
-                    Dim S As New Global.SteelConnection.StiffenerPlate
+                    Dim S As New Global.HelixPile.SteelConnection.StiffenerPlate
                     If i > LastStiffenerIndex Then
-                        WWC.Stiffeners.Add(New Global.SteelConnection.StiffenerPlate With {.Name = "FlangeStiff-" & i, .T = XShift, .Height = Housing, .Width = WeldLength, .Weld = Tw})
+                        WWC.Stiffeners.Add(New Global.HelixPile.SteelConnection.StiffenerPlate With {.Name = "FlangeStiff-" & i, .T = XShift, .Height = Housing, .Width = WeldLength, .Weld = Tw})
                     End If
 
 

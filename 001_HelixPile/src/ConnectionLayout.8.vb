@@ -129,8 +129,8 @@ Partial Module ConnectionLayout
                         StiffenerOffset = Stiffener_Height
                 End Select
 
-                If i > StiffenerCount Then ConnObj.Stiffeners.Add(New Global.SteelConnection.StiffenerPlate With {.Name = "Stiffener" & i, .T = StiffenerT, .Height = Stiffener_Height, .Width = Stiffener_Width, .Weld = StiffenerWeld})
-                Dim StiffenerObj As Global.SteelConnection.StiffenerPlate = ConnObj.Stiffeners(i)
+                If i > StiffenerCount Then ConnObj.Stiffeners.Add(New Global.HelixPile.SteelConnection.StiffenerPlate With {.Name = "Stiffener" & i, .T = StiffenerT, .Height = Stiffener_Height, .Width = Stiffener_Width, .Weld = StiffenerWeld})
+                Dim StiffenerObj As Global.HelixPile.SteelConnection.StiffenerPlate = ConnObj.Stiffeners(i)
                 StiffenerObj.Path.Clear()
                 StiffenerObj.N1 = SlabReinforcement.SlabPoint.NodeMiddle(Path1(0), Path1(3))
                 StiffenerObj.N2 = SlabReinforcement.SlabPoint.NodeMiddle(Path1(1), Path1(2))

@@ -105,10 +105,10 @@ Partial Module ConnectionLayout
             C.AngHOR = Me.AngHOR
             C.AngVER = Me.AngVER
             C.BasePlateWeld = Me.BasePlateWeld
-            C.BasePlateWelds.AddRange(Global.SteelConnection.Weld.CloneList(Me.BasePlateWelds))
-            C.StrutWelds.AddRange(Global.SteelConnection.Weld.CloneList(Me.StrutWelds))
-            C.ConnectorWelds.AddRange(Global.SteelConnection.Weld.CloneList(Me.ConnectorWelds))
-            C.Stiffeners.AddRange(Global.SteelConnection.StiffenerPlate.CloneList(Me.Stiffeners))
+            C.BasePlateWelds.AddRange(Global.HelixPile.SteelConnection.Weld.CloneList(Me.BasePlateWelds))
+            C.StrutWelds.AddRange(Global.HelixPile.SteelConnection.Weld.CloneList(Me.StrutWelds))
+            C.ConnectorWelds.AddRange(Global.HelixPile.SteelConnection.Weld.CloneList(Me.ConnectorWelds))
+            C.Stiffeners.AddRange(Global.HelixPile.SteelConnection.StiffenerPlate.CloneList(Me.Stiffeners))
             C.ConnectionBeamType = Me.ConnectionBeamType
             C.Beam = Me.Beam
             C.Stub_C = Me.Stub_C
@@ -143,11 +143,11 @@ Partial Module ConnectionLayout
             destConnection.CoverPlateTag = Me.CoverPlateTag
             destConnection.BasePlateWeld = Me.BasePlateWeld
             destConnection.BasePlateWelds.Clear()
-            destConnection.BasePlateWelds.AddRange(Global.SteelConnection.Weld.CloneList(Me.BasePlateWelds))
+            destConnection.BasePlateWelds.AddRange(Global.HelixPile.SteelConnection.Weld.CloneList(Me.BasePlateWelds))
             destConnection.StrutWelds.Clear()
-            destConnection.StrutWelds.AddRange(Global.SteelConnection.Weld.CloneList(Me.StrutWelds))
+            destConnection.StrutWelds.AddRange(Global.HelixPile.SteelConnection.Weld.CloneList(Me.StrutWelds))
             destConnection.ConnectorWelds.Clear()
-            destConnection.ConnectorWelds.AddRange(Global.SteelConnection.Weld.CloneList(Me.ConnectorWelds))
+            destConnection.ConnectorWelds.AddRange(Global.HelixPile.SteelConnection.Weld.CloneList(Me.ConnectorWelds))
             destConnection.ConnectorWeld = Me.ConnectorWeld
             If Me.Stiffeners.Count > 0 Then
                 For Each St In destConnection.Stiffeners
@@ -223,14 +223,14 @@ Partial Module ConnectionLayout
         Public Sub AddOrAdjustMatchingWeld(ByRef Length As Double, ByRef Side As Integer, ByVal DeleteExisting As Boolean)
             If IncludesWeldOnSide(Side) = False Then
                 If DeleteExisting Then StrutWelds.Clear()
-                Dim N As New Global.SteelConnection.Weld
+                Dim N As New Global.HelixPile.SteelConnection.Weld
                 N.Use = True
                 N.Throat = Me.BaseWeld
                 N.L = Length
                 N.SideIndex = Side
                 StrutWelds.Add(N)
             Else
-                Dim W As Global.SteelConnection.Weld = ReturnMatchingWeld(Side)
+                Dim W As Global.HelixPile.SteelConnection.Weld = ReturnMatchingWeld(Side)
                 W.Use = True
                 W.L = Length
                 W.SideIndex = Side

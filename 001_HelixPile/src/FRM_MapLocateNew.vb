@@ -93,7 +93,7 @@ Public Class FRM_MapLocateNew
         MyBase.New()
         'save to object
         Me.ExcavationMarkers = mapexcavationpoints
-        For Each item As MapExcavationPoints In mapexcavationpoints
+        For Each item As SoilParametersGeneration.MapExcavationPoints In mapexcavationpoints
             Me.ExcavationPins &= "|||" & item.GetMarker
         Next
         InitializeComponent()
@@ -482,7 +482,7 @@ Public Class FRM_MapLocateNew
 
         GoogleMapControl.Overlays.Clear()
         Dim markers As New GMap.NET.WindowsForms.GMapOverlay("MarkersLayer")
-        For Each pointnametuple As MapExcavationPoints In points
+        For Each pointnametuple As SoilParametersGeneration.MapExcavationPoints In points
             Dim lat As Double = pointnametuple.GetValidLatitude
             Dim lon As Double = pointnametuple.GetValidLongitude
             If Not (Double.IsNaN(lat) OrElse Double.IsNaN(lon)) Then

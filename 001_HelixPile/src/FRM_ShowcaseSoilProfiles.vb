@@ -3,7 +3,7 @@ Option Compare Text
 Imports SoilParametersGeneration
 
 Public Class FRM_ShowcaseSoilProfiles
-    Private ProjectInput As SoilParametersGeneration.ProjectInputForGpt = New ProjectInputForGpt
+    Private ProjectInput As SoilParametersGeneration.ProjectInputForGpt = New SoilParametersGeneration.ProjectInputForGpt
     Private UnitConvertor As UnitConversions.UnitConversion = Nothing
     Friend Sub New(ByRef soilInput As SoilParametersGeneration.ProjectInputForGpt)
         ProjectInput = soilInput

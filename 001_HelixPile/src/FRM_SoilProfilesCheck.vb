@@ -30,7 +30,7 @@ Public Class FRM_SoilProfilesCheck
         SoilGrid.Columns.Add(CreateColumnText("Description", 44))
         SoilGrid.Columns.Add(CreateColumnButton("Show", 30))
 
-        For Each thisProject As ProjectInputForGpt In projects
+        For Each thisProject As SoilParametersGeneration.ProjectInputForGpt In projects
             SoilGrid.Rows.Add(GenerateSoilRow(thisProject, R > 0))
             R -= 1
         Next
@@ -76,7 +76,7 @@ Public Class FRM_SoilProfilesCheck
             Exit Sub
         End If
 
-        Dim CurrentSoil As ProjectInputForGpt = TryCast(SoilGrid.Rows(e.RowIndex).Tag, ProjectInputForGpt)
+        Dim CurrentSoil As SoilParametersGeneration.ProjectInputForGpt = TryCast(SoilGrid.Rows(e.RowIndex).Tag, SoilParametersGeneration.ProjectInputForGpt)
 
         If CurrentSoil Is Nothing Then
             MessageBox.Show("SoilProfile info is not available.")
@@ -147,7 +147,7 @@ Public Class FRM_SoilProfilesCheck
     End Sub
     Public Sub MakeAllSoilsSI()
 
-        For Each thisSoil As ProjectInputForGpt In SoilProfilesReturn
+        For Each thisSoil As SoilParametersGeneration.ProjectInputForGpt In SoilProfilesReturn
             If CheckSI(thisSoil) = False Then
                 ChangeToSI(thisSoil)
             End If

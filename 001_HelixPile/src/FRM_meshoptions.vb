@@ -1,6 +1,6 @@
 Public Class FRM_meshoptions
-    Dim meshSettings As [of].DesignSection
-    Friend Sub New(ByRef settings As [of].DesignSection)
+    Dim meshSettings As SummaryTableBuilder.DesignSection
+    Friend Sub New(ByRef settings As SummaryTableBuilder.DesignSection)
         InitializeComponent()
         Me.meshSettings = settings
         Call uploadtoForm()

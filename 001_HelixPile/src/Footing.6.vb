@@ -220,7 +220,7 @@ Partial Module MOD_Footings
             Dim PG As DeepExLink.Vertex
             PG = GetTransformedCoordinates(MyW.x, MyW.RES.y, DS.AngleFromY)
             '..................
-            Dim RR As MOD_BoringClass.Boring
+            Dim RR As BoringHelpers.Boring
             RR = DS.BoringAtX(MyW.x, MyN, MySoils)
             Dim sl1 As Soil
             ' The soil is sampled 0.01 below z so the lookup falls inside the layer beneath z
@@ -532,7 +532,7 @@ Partial Module MOD_Footings
             If Me.UseHeaderPlate Then
                 ' The header plate is drawn only when it is enabled and has a positive width.
                 If Me.PlateB > 0.0 Then
-                    Dim NODES As List(Of Node3D) = ReturnHeaderPlateCoordinatePath(MyI, True, FootingTHETA)
+                    Dim NODES As List(Of SlabReinforcement.SlabPoint) = ReturnHeaderPlateCoordinatePath(MyI, True, FootingTHETA)
                     Dim PN As New Pen(Brushes.Black)
                     PN.DashStyle = Drawing2D.DashStyle.Dash
                     Call DrawClosedNodePathPlan(NODES, g, Xo, Yo, MyG, PN)

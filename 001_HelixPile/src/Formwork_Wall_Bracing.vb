@@ -94,7 +94,7 @@ Partial Public Class ConnectionRegenerator
             bVerNode.Z = ZWeld
 
             If index > upperLimit Then
-                Dim sph As New Global.SteelConnection.StiffenerPlate With {.T = DistFromWaler, .Weld = HorizontalSpacing, .Width = beamWidth, .Height = VerticalSpacing}
+                Dim sph As New Global.HelixPile.SteelConnection.StiffenerPlate With {.T = DistFromWaler, .Weld = HorizontalSpacing, .Width = beamWidth, .Height = VerticalSpacing}
 
                 sph.Name = "Stiffener " & (index + 1) & " Rear Plate"
                 sph.N1.X = tHorNode.X
@@ -104,7 +104,7 @@ Partial Public Class ConnectionRegenerator
                 sph.N2.Y = bHorNode.Y
                 sph.N2.Z = bHorNode.Z
 
-                Dim stiff1 As New Global.SteelConnection.StiffenerPlate With {.T = DistFromWaler, .Weld = HorizontalSpacing, .Width = beamWidth, .Height = VerticalSpacing}
+                Dim stiff1 As New Global.HelixPile.SteelConnection.StiffenerPlate With {.T = DistFromWaler, .Weld = HorizontalSpacing, .Width = beamWidth, .Height = VerticalSpacing}
                 stiff1.Name = "Stiffener " & (index + 1) & " Front Plate"
                 stiff1.N1.X = tHorNode.X
                 stiff1.N1.Y = tHorNode.Y

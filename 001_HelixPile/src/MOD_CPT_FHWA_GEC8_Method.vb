@@ -5,8 +5,8 @@ Module MOD_CPT_FHWA_GEC8_Method
         '   This module contains functions and methods fr calculation of ulitmate pile capacity stresses
         '   controlled by the local soil strength parameters.
 
-        Public CapMethodsFS As New List(Of CPT_PileMethod)
-        Public TipMethodsFS As New List(Of CPT_PileMethod)
+        Public CapMethodsFS As New List(Of PileDesignMethods.PileMethod)
+        Public TipMethodsFS As New List(Of PileDesignMethods.PileMethod)
 
         Sub New()
             SetSideMethods()
@@ -30,12 +30,12 @@ Module MOD_CPT_FHWA_GEC8_Method
         Public PercentToUpperLimit As Double ' = (fs - fsBase) / (fsUpper - fsLower) in Percent 0-100
 
         Sub SetSideMethods()
-            Dim P As New CPT_PileMethod
+            Dim P As New PileDesignMethods.PileMethod
             P.SetSideMethods_FHWA_GEC8(CapMethodsFS)
         End Sub
 
         Sub SetUpTipMethods()
-            Dim P As New CPT_PileMethod
+            Dim P As New PileDesignMethods.PileMethod
             P.SetTipMethods_FHWA_GEC8((TipMethodsFS))
         End Sub
         ''' <summary>

@@ -15,8 +15,8 @@ Module MOD_CPT_LCPC_Method_1983
         Public Const SideGroup_IIB As Integer = 3
 
 
-        Public CapMethodsFS As New List(Of CPT_PileMethod)
-        Public TipMethodsFS As New List(Of CPT_PileMethod)
+        Public CapMethodsFS As New List(Of PileDesignMethods.PileMethod)
+        Public TipMethodsFS As New List(Of PileDesignMethods.PileMethod)
 
         ''' <summary>
         ''' Tip curve index is soil column plus 4 for group 2, in the order clay, silt, sand and
@@ -64,13 +64,13 @@ Module MOD_CPT_LCPC_Method_1983
             SetUpTipMethods()
         End Sub
         Sub SetUpSideMethods()
-            Dim P As New CPT_PileMethod
+            Dim P As New PileDesignMethods.PileMethod
             P.SetSideMethods_LCPC_1982(CapMethodsFS)
 
         End Sub
 
         Sub SetUpTipMethods()
-            Dim P As New CPT_PileMethod
+            Dim P As New PileDesignMethods.PileMethod
             P.SetTipMethods_LCPC_1982(TipMethodsFS)
         End Sub
 

@@ -2,8 +2,8 @@ Module MOD_CPT_LPC_Method
 
     Public Class CPT_LPC_method
 
-        Public CapMethodsFS As New List(Of CPT_PileMethod)
-        Public TipMethodsFS As New List(Of CPT_PileMethod)
+        Public CapMethodsFS As New List(Of PileDesignMethods.PileMethod)
+        Public TipMethodsFS As New List(Of PileDesignMethods.PileMethod)
 
         ''' <summary>
         ''' These are positions in CapMethodsFS, so Curve3 is position 3 and the sand and gravel
@@ -31,11 +31,11 @@ Module MOD_CPT_LPC_Method
             SetUpTipMethods()
         End Sub
         Public Sub SetUpSideMethods()
-            Dim P As New CPT_PileMethod
+            Dim P As New PileDesignMethods.PileMethod
             P.SetSideMethods_LPCL(CapMethodsFS)
         End Sub
         Public Sub SetUpTipMethods()
-            Dim P As New CPT_PileMethod
+            Dim P As New PileDesignMethods.PileMethod
             P.SetTipMethods_LPCL(TipMethodsFS)
         End Sub
 

@@ -1584,7 +1584,7 @@ EndOfCalc:
         Dim AAmp As Double
         Dim Art As Double
         Dim DividedM As Double
-        Dim SL_P As New MOD_ConcreteSections.ConcreteSection(0)
+        Dim SL_P As New SectionModule.ConcreteSection(0)
 
         Dim Smini As Double
         Dim FoundOption As Boolean = False
@@ -1908,7 +1908,7 @@ EndOfFunction:
         Dim AAmp As Double
         Dim Art As Double
         Dim DividedM As Double
-        Dim SL_P As New MOD_ConcreteSections.ConcreteSection(0)
+        Dim SL_P As New SectionModule.ConcreteSection(0)
 
         Dim Smini As Double
         Dim FoundOption As Boolean = False
@@ -2062,7 +2062,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
 
                 'STEP 1: Calc C  unit conversions
                 UC = DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
-                Dim TMyI As ProjectInformation
+                Dim TMyI As ProjectInfoHelper.ProjectInfo2
                 ResetProjectInfo(TMyI, 1)
                 RatioUC = DSslab / UC.Dx
                 DmaxUC = Dmax / UC.Dx
@@ -2192,7 +2192,7 @@ EndOfFunction:
         Dim AAmp As Double
         Dim Art As Double
         Dim DividedM As Double
-        Dim SL_P As New MOD_ConcreteSections.ConcreteSection(0)
+        Dim SL_P As New SectionModule.ConcreteSection(0)
         Dim Smini As Double
         Dim FoundOption As Boolean = False
         Dim isOK() As Boolean
@@ -2356,7 +2356,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
                 UC = DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
                 ' TMyI is reset with unit system 1 and passed to CIRCOL_Mult, since SL_P is now in
                 ' the base system.
-                Dim TMyI As ProjectInformation
+                Dim TMyI As ProjectInfoHelper.ProjectInfo2
                 ResetProjectInfo(TMyI, 1)
                 RatioUC = DSslab / UC.D
                 DmaxUC = Dmax / UC.D
@@ -3626,11 +3626,11 @@ EndOfFunction:
                                     ByRef MCONC() As MaterialRoutines.Material,
                                     ByRef MREB() As MaterialRoutines.Material,
                                     ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
-        Dim ST As New MOD_ConcreteSections.ConcreteSection(0)
+        Dim ST As New SectionModule.ConcreteSection(0)
         Dim P1 As Double
         Dim PMAX As Double
         Dim UC As UnitConversion
-        Dim MM As MODprojectInfo.ProjectInformation
+        Dim MM As ProjectInfoHelper.ProjectInfo2
         Dim EyREB As Double
         Dim FspyConv As Double
         'UnitConvert(0)= US kip ,ksi, etc

@@ -463,7 +463,7 @@ Module MOD_DCP
                          ByRef DS As DesignSection, ByRef AddYtittle As Integer)
             ' Any drawing error jumps to L0, and the rest of the graph is skipped without notice.
             On Error GoTo L0
-            Dim MYGRAPH As GraphSetting
+            Dim MYGRAPH As GraphDrawing2.GraphSettings
             ' Rounds the axis maximum up to the next full 10 above the peak. Example: peak 23
             ' gives 30, and peak 30 gives 40.
             Dim N10max As Integer = MaxN10() : N10max = Int(N10max / 10) * 10 + 10

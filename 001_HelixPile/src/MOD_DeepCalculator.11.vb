@@ -288,7 +288,7 @@ Partial Module MOD_DeepCalculator
 
             Dim LcBoring As New Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(LcBoring, False, False)
-            Dim ScratchWriter As New ScratchWriter()
+            Dim ScratchWriter As New FileUtilities.LogFile()
             Dim myList As New List(Of Stage)
             'temporary soil parameters and propertied used for spring calculations
             For i As Integer = 0 To DS.GetNumberOfStages()
@@ -378,7 +378,7 @@ Partial Module MOD_DeepCalculator
             Next
 
 
-            Dim tempUserCode As New General_SoilCode 'setup default temp code
+            Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet 'setup default temp code
             DS.Return_TempUserCode(0, tempUserCode)
             For Each w In F.SideWalls
                 For Each u In w.RES
@@ -396,7 +396,7 @@ Partial Module MOD_DeepCalculator
         ''' factors come last so they scale the stresses just computed.
         ''' </summary>
         Public Shared Sub SetPileCapSideWallPressures(ByRef F As Footing, ByRef DS As DesignSection, ByRef P3 As Project3D_Deep, ByRef MyN As Integer)
-            Dim tempUserCode As New General_SoilCode 'setup default temp code
+            Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet 'setup default temp code
             DS.Return_TempUserCode(MyN, tempUserCode)
             ' Surcharges here use no strength factor and no earthquake; seismic pressures are
             ' added afterwards.

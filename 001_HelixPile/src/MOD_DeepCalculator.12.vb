@@ -239,7 +239,7 @@ Partial Module MOD_DeepCalculator
                         End If
                         If L.Count > 0 Then
 
-                            Dim XML As New MOD_XmlResults.MyXML_Result
+                            Dim XML As New FormulaFormatting.FractionBuilder
                             Dim MYB = DS.BoringAtX(W.x, MyN, MySoils)
                             Dim Eco As String
                             ' Field surcharges are ignored and not added as vertical load.

@@ -98,7 +98,7 @@ Partial Module MOD_DeepCalculator
             mElasticFactor = Max(mElasticLoads, 0)
 
 
-            Dim DesignPoint As New Dpoint
+            Dim DesignPoint As New GraphDrawing2.DataPoint
 
             mElasticLoads_Line = 0
             UseRigidity = UseRigidityEquationsB

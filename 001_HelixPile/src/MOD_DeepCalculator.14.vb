@@ -19,7 +19,7 @@ Partial Module MOD_DeepCalculator
             Dim dH As Double
             Dim dB As Double, dQ As Double
             Dim x1 As Double, x2 As Double, y1 As Double, y2 As Double, dQx As Double, dQy As Double, dQz As Double
-            Dim q1 As New Dpoint, q2 As New Dpoint, p1 As New Dpoint, p2 As New Dpoint
+            Dim q1 As New GraphDrawing2.DataPoint, q2 As New GraphDrawing2.DataPoint, p1 As New GraphDrawing2.DataPoint, p2 As New GraphDrawing2.DataPoint
             Dim HWall As Double, HWallR As Double, HWallSide As Double
             Dim ySUR As Double, ySurfaceAtX As Double
             SH_StripLoad = 0
@@ -218,7 +218,7 @@ Partial Module MOD_DeepCalculator
             Dim dH As Double
             Dim dB As Double, dQ As Double
             Dim x1 As Double, x2 As Double, y1 As Double, y2 As Double, dQx As Double, dQy As Double
-            Dim q1 As New Dpoint, q2 As New Dpoint, p1 As New Dpoint, p2 As New Dpoint
+            Dim q1 As New GraphDrawing2.DataPoint, q2 As New GraphDrawing2.DataPoint, p1 As New GraphDrawing2.DataPoint, p2 As New GraphDrawing2.DataPoint
             Dim ySUR As Double
             SH_StripLoad_ForceTreatAsSurfaceLoad = 0
             dB = MyS.x(1) - MyS.x(0)
@@ -339,7 +339,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Function Calculate_SH_StripLoads_AtPoint(ByRef MyN As Integer, ByRef S As List(Of Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef UseRigidityEquations As Boolean, ByRef SC As SoilCodeCase, ByRef P3 As Project3D_Deep, Optional IgnoreSide As Integer = 0) As Double
             Dim i As Integer
             Dim SH As Double, SH_Sum As Double, SH_Piece As Double
-            Dim Ptmp As Dpoint
+            Dim Ptmp As GraphDrawing2.DataPoint
             Dim LF As Double, LL As Double
             If S.Count = 0 Then Exit Function
             Ptmp.X = x

@@ -38,7 +38,7 @@ Partial Module MOD_DeepCalculator
             ' With no surcharges the result is 0 and qPermCalculated keeps the value the caller
             ' passed in.
             If S.Count = 0 Then Exit Function
-            Dim P As MODgraphs.Dpoint
+            Dim P As GraphDrawing2.DataPoint
             Dim s_LoadMultiplier, s_RedFactor As Double
             P.X = x
             P.Y = z
@@ -94,7 +94,7 @@ Partial Module MOD_DeepCalculator
         ''' </summary>
         Public Shared Function SZ_StripLoad(ByRef MyS As Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean,
                                             ByRef MyST As MOD_StageClass.Stage, ByRef MyW As MOD_WallResults.WallResults, ByRef P3 As Project3D_Deep) As Double
-            Dim P1, P2, q1, q2 As MODgraphs.Dpoint
+            Dim P1, P2, q1, q2 As GraphDrawing2.DataPoint
             Dim xi As Double
             Dim zi, dQx, dQz, Lx, Lz, dZdX As Double
             Dim NDiv As Integer = 50

@@ -154,7 +154,7 @@ Partial Module MOD_DeepCalculator
                 Dim sidePointIndex, firstIndex As Integer
                 Dim xVertical, zVertical As Double
                 Dim NODE3A As Mod_Math.NODE
-                Dim Vpath() As MODgraphs.Dpoint
+                Dim Vpath() As GraphDrawing2.DataPoint
                 Dim SI As List(Of Mod_Math.NODE)
                 Dim iP As Integer
                 ' The walk goes from the lowest wall projection upward. Each path point loads the
@@ -301,7 +301,7 @@ Partial Module MOD_DeepCalculator
 
 #Region "Line Loads - Vertical"
 
-        Public Shared Sub LineLoad_ApplyToWallWithTriangularDistribution(ByRef L As MOD_LineLoads.LineLoad, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyWi As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+        Public Shared Sub LineLoad_ApplyToWallWithTriangularDistribution(ByRef L As LineLoads.LineLoad, ByRef MyW As MOD_WallResults.WallResults, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyWi As MOD_WallResults.WallInstance, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             ' THETAdeg holds radians, 90 minus STRIP_BETA converted. When soil friction is used it
             ' is replaced by FR of the soil 0.01 below the load.

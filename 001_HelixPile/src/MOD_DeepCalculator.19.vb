@@ -31,7 +31,7 @@ Partial Module MOD_DeepCalculator
             Dim L1 As Double, R1 As Double, L2 As Double, R2 As Double, hL As Double
             Dim sL As Soil, sR As Soil
             Dim isRect As Boolean
-            Dim d As New Dpoint
+            Dim d As New GraphDrawing2.DataPoint
 
             L1 = S1.x(0)
             R1 = S1.z(0, MyN)

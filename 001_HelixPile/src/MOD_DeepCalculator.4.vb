@@ -425,7 +425,7 @@ Partial Module MOD_DeepCalculator
             'We are using dynamic layer creation here
             Dim myN As Integer
             Dim i As Integer
-            Dim myB As New MOD_BoringClass.Boring(False)
+            Dim myB As New BoringHelpers.Boring(False)
             MyB1.CopyTo(myB, False, False)
             Dim Nlayers As Integer = myB.Nlayers
             Dim Nst As Integer = MyST.Count - 1 'last stage
@@ -438,7 +438,7 @@ Partial Module MOD_DeepCalculator
             Dim IP As Integer
 
 
-            Dim MyLeftSurf As ModBorings.SurfaceLine = DS.LayerLines(0)
+            Dim MyLeftSurf As SurfaceLineModule.SurfaceLine = DS.LayerLines(0)
             MyLeftSurf.GenerateEquivalentBoringAtX(0, MyW.RES.x, DS, myB, MySoils, P3)
             Nlayers = myB.Nlayers
 
@@ -537,7 +537,7 @@ Partial Module MOD_DeepCalculator
             Dim INDY As Integer
 
 
-            Dim MyBWorking As New MOD_BoringClass.Boring(False)
+            Dim MyBWorking As New BoringHelpers.Boring(False)
             MyB1.CopyTo(MyBWorking, False, False)         'make a copy of the original borings, that always has all the original soil layer data
             MOD_SoilZone.SoilZone.AdjustBoringForZones(MyBWorking, 0, MyW.RES.x, MySoils, DS.SoilZones)  'now update it for max mines, strengths, etc. - if necessary
 

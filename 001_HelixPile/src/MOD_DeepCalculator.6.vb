@@ -368,10 +368,10 @@ Partial Module MOD_DeepCalculator
             Dim Ncodes As Integer
             Dim Nstages As Integer
             Dim MyN1 As Integer
-            Dim basecode1 As MOD_SoilCodes.General_SoilCode
+            Dim basecode1 As SoilCodeDefaults.SoilCodeSet
 
             Ncodes = 0
-            basecode1 = New MOD_SoilCodes.General_SoilCode(Ncodes)
+            basecode1 = New SoilCodeDefaults.SoilCodeSet(Ncodes)
             If DS.Stages(0).UseMultipleCodes Then
                 Nstages = DS.GetNumberOfStages
                 For MyN1 = 0 To Nstages
@@ -410,10 +410,10 @@ Partial Module MOD_DeepCalculator
             Dim Ncodes As Integer
             Dim Nstages As Integer
             Dim MyN1 As Integer
-            Dim basecode1 As MOD_SoilCodes.General_SoilCode
+            Dim basecode1 As SoilCodeDefaults.SoilCodeSet
 
             Ncodes = 0
-            basecode1 = New MOD_SoilCodes.General_SoilCode(Ncodes)
+            basecode1 = New SoilCodeDefaults.SoilCodeSet(Ncodes)
             If DS.Stages(0).UseMultipleCodes Then
                 Nstages = DS.GetNumberOfStages
                 For MyN1 = 0 To Nstages

@@ -26,7 +26,7 @@ Partial Module MOD_DeepCalculator
                 Dim tempS0 As New Soil
                 tempS0.SoilType = MySP.SoilType(MyN)
                 tempS0.FR = MySP.Fr(MyN)
-                Dim R0 As New MyXML_Result
+                Dim R0 As New FormulaFormatting.FractionBuilder
 
                 MySP.Fr(MyN) = MySPT.SetFrictionAtElevation(Elevation, tempS0, MySVE, tempUserCode, SL_EQ.SoilFrictionSPT_Equation, IsRAD, MyI, R0,
                                                             TempC0, TempSUBz, TempFriction, AnalysisMethodTyp)
@@ -49,7 +49,7 @@ Partial Module MOD_DeepCalculator
                         TempSoil.SoilType = MySP.SoilType(MyN)
                         TempSoil.FR = MySP.Fr(MyN)
                         TempSoil.c = MySP.c(MyN)
-                        Dim R0 As New MyXML_Result
+                        Dim R0 As New FormulaFormatting.FractionBuilder
                         MySP.c(MyN) = MySPT.SetUndrainedStrengthAtElevation(Elevation, TempSoil, MySVE, tempUserCode, R0)
                     End If
                 End If
@@ -62,7 +62,7 @@ Partial Module MOD_DeepCalculator
                     TempSoil.c = MySP.c(MyN)
                     TempSoil.OCR = MySP.OCR(MyN)
                     Dim TempSigV0 As Double
-                    Dim R0 As New MyXML_Result
+                    Dim R0 As New FormulaFormatting.FractionBuilder
                     ' OCR is written first because the Ko line below reads it back from the
                     ' spring.
                     MySP.OCR(MyN) = MySPT.SetOCRatElevation(Elevation, TempSoil, MySVE, TempSigV0, MySVEcurrent)

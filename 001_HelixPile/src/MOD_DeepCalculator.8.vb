@@ -22,14 +22,14 @@ Partial Module MOD_DeepCalculator
 
             Dim Myi, Myj As Integer
 
-            Dim B As New MOD_BoringClass.Boring(False)
+            Dim B As New BoringHelpers.Boring(False)
             MyB1.CopyTo(B)
             Dim N As Integer = B.Nlayers
             Dim NStages As Integer = MyST.Count - 1
             Dim AmtWater As Double
             Dim AmtWaterExc As Double
 
-            Dim Bx = New MOD_BoringClass.Boring(False)
+            Dim Bx = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(0, MyW.RES.X, DS, Bx, MySoils, P3)
             For Myi = 0 To MyST.Count - 1
                 ' Each stage restarts from the unzoned boring Bx before its zones are applied.

@@ -60,7 +60,7 @@ Partial Module MOD_DeepCalculator
                 ' elevation setup works on its own instance rather than the project's.
                 For Each mys As MOD_Footings.PerimeterWall In F.SideWalls
                     For Each mys2 As MOD_WallResults.WallResults In mys.Res
-                        Dim myb As New MOD_BoringClass.Boring(False)
+                        Dim myb As New BoringHelpers.Boring(False)
                         P3.Borings(DS.BoringIndex).CopyTo(myb, False, False)
 
                         SetUpSideWallElevations(myb, DS, mys2.RES)
@@ -379,7 +379,7 @@ Partial Module MOD_DeepCalculator
                         MyST.MyXML.Add_SimpleText("Water pressures are calculated with 1D flow method for stage: " & MyST.Name)
                         Dim myR As Double
                         Dim dhw1, dhw2 As Double
-                        Dim MyBoring, MyBoring_rm As MOD_BoringClass.Boring
+                        Dim MyBoring, MyBoring_rm As BoringHelpers.Boring
                         ' This reads DS.UseCustomLineMode, not the UseCustomLineMode argument.
                         If DS.UseCustomLineMode = True Then
                             MyR = Math.Round(MyW.RES.x, 3)

@@ -208,7 +208,7 @@ Partial Module MOD_DesignSection
                 DS2.LineLoads.Clear()
                 NStages = DS1.LineLoads.Count - 1
                 For i = 0 To NStages
-                    Dim SU1 As New MOD_LineLoads.LineLoad
+                    Dim SU1 As New LineLoads.LineLoad
                     DS1.LineLoads(i).Copy(SU1, False)
                     DS2.LineLoads.Add(SU1)
                 Next

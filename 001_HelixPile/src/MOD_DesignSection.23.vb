@@ -450,7 +450,7 @@ Partial Module MOD_DesignSection
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "CPTlog"
-                        Project3D.CPTlogs.Add(New CPTlog(0))
+                        Project3D.CPTlogs.Add(New CptAnalysis.CptSounding(0))
                         Dim UB As Integer = Project3D.CPTlogs.Count - 1
                         Project3D.CPTlogs(UB).ReadFromXML(XN)
                 End Select

@@ -49,7 +49,7 @@ Partial Module MOD_DesignSection
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim K As Integer = DS.Return_UserCodeIndex()
-                    Dim TMP_SC As New General_SoilCode(0)
+                    Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                     DS.Return_TempUserCode(MyN, K, TMP_SC)
                     ' The temporary user code is read at case 0 and combination 0 only.
                     FS = TMP_SC.PileR(2).GammaB(0)
@@ -82,7 +82,7 @@ Partial Module MOD_DesignSection
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim K As Integer = DS.Return_UserCodeIndex()
-                    Dim TMP_SC As New General_SoilCode(0)
+                    Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                     DS.Return_TempUserCode(MyN, K, TMP_SC)
                     FS = TMP_SC.PileR(2).GammaST(0)
                     F_Skin = TMP_SC.S(0).F_Qskin
@@ -153,7 +153,7 @@ Partial Module MOD_DesignSection
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim K As Integer = DS.Return_UserCodeIndex()
-                    Dim TMP_SC As New General_SoilCode(0)
+                    Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                     DS.Return_TempUserCode(MyN, K, TMP_SC)
                     If TMP_SC.S(0).RiskBasedMethodForPileCapacity > 0 Then
                         Return 1 / HA.Return_PHI_g_ULT(HA.RiskSettings, TMP_SC.S(0).RiskBasedMethodForPileCapacity)
@@ -234,7 +234,7 @@ Partial Module MOD_DesignSection
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim K As Integer = DS.Return_UserCodeIndex()
-                    Dim TMP_SC As New General_SoilCode(0)
+                    Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                     DS.Return_TempUserCode(MyN, K, TMP_SC)
                     If Not TMP_SC.HasAASHTOdefs Then
                         Select Case PILE_TYPE
@@ -296,7 +296,7 @@ Partial Module MOD_DesignSection
             End If
             If DS.Stages(MyN).UseMultipleCodes Then
                 Dim K As Integer = DS.Return_UserCodeIndex()
-                Dim TMP_SC As New General_SoilCode(0)
+                Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                 DS.Return_TempUserCode(MyN, K, TMP_SC)
                 If Not TMP_SC.HasAASHTOdefs Then
                     Select Case PILE_TYPE

@@ -32,7 +32,7 @@ Partial Module MOD_DesignSection
 
         Public iCritFoot As Integer = -1
         Public iCritFTpile As Integer = -1
-        Public Soil_Equation As SoilModule.SoilSample = New Soil_Equations
+        Public Soil_Equation As SoilModule.SoilSample = New SoilModule.SoilSample
         Public Footings As New List(Of Footing)
         Public SoilZones As New List(Of SoilZone)
         Public Soil_Changes As New List(Of SOIL_CHANGE)

@@ -220,11 +220,11 @@ Partial Module MOD_DesignSection
             FF.T = 1.0
 
             ' Estimating Pile Locations
-            Dim PileLocations As New List(Of Node3D)
-            Dim TempNode(2) As Node3D
-            TempNode(0) = New Node3D
-            TempNode(1) = New Node3D
-            TempNode(2) = New Node3D
+            Dim PileLocations As New List(Of SlabReinforcement.SlabPoint)
+            Dim TempNode(2) As SlabReinforcement.SlabPoint
+            TempNode(0) = New SlabReinforcement.SlabPoint
+            TempNode(1) = New SlabReinforcement.SlabPoint
+            TempNode(2) = New SlabReinforcement.SlabPoint
 
             ' Two piles sit at x = -Xtri/3 and the third at +2Xtri/3, so the x-centroid is the cap
             ' origin. Example: Bx = By = 3, Dside 0.3 and SideOffset 0.7 give Xtri = Ytri = 2.0.
@@ -320,8 +320,8 @@ Partial Module MOD_DesignSection
 
             ' The centre pile is added only when at least one inner ring exists.
             If cMax >= 1 Then
-                Dim TempNode As New List(Of Node3D)
-                Dim Temp1 As New Node3D
+                Dim TempNode As New List(Of SlabReinforcement.SlabPoint)
+                Dim Temp1 As New SlabReinforcement.SlabPoint
                 Temp1.X = 0
                 Temp1.Y = 0
                 TempNode.Add(Temp1)

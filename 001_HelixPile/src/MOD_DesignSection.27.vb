@@ -122,7 +122,7 @@ Partial Module MOD_DesignSection
             ' remaining stages are still processed.
             On Error Resume Next
             Dim nCase As Integer = DS.Return_UserCodeIndex()
-            Dim TempCode As General_SoilCode = Nothing
+            Dim TempCode As SoilCodeDefaults.SoilCodeSet = Nothing
             Reset_SoilCode(TempCode)
             With DS
                 For i = 0 To .Stages.GetUpperBound(0)
@@ -264,7 +264,7 @@ Partial Module MOD_DesignSection
 
             Dim Pt1, Pt2, Pt3, Pt4 As Point
             Dim rescX, rescY As Single
-            Dim MyDSForPile As New DataSeriesSettings
+            Dim MyDSForPile As New GraphDrawing2.SeriesStyle
             For i = 0 To Me.Combinations.Count - 1
                 If Combinations(i).IsSameAllStages Then n1 = 0 Else n1 = MyStage
                 If Combinations(i).IsActive(n1) Or Combinations(i).IsSameAllStages Then
@@ -386,7 +386,7 @@ Partial Module MOD_DesignSection
                             Select Case csec.LocalName
                                 Case "BasicLoad"
                                     Dim index As Integer = CInt(csec.Attributes("ID").InnerText)
-                                    Me.myLoads.Add(New BasicLoadTrap)
+                                    Me.myLoads.Add(New Loads.StagedLoad)
                                     ' The new load is appended and then addressed by its ID, so
                                     ' IDs must run 0, 1, 2, ... in document order, as WriteToXML
                                     ' writes them.
@@ -400,7 +400,7 @@ Partial Module MOD_DesignSection
             For i = 0 To Me.myLoads.Count - 1
                 ' Combinations start as copies of the loads so that their indexes and stage arrays
                 ' match. calculateLoadFactors later overwrites the Q values with factored ones.
-                Me.Combinations.Add(CType(Me.myLoads(i).copyme, BasicLoadTrap))
+                Me.Combinations.Add(CType(Me.myLoads(i).copyme, Loads.StagedLoad))
             Next
 
         End Sub

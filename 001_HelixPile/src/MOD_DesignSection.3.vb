@@ -252,7 +252,7 @@ Partial Module MOD_DesignSection
 
 
     End Sub
-    Public Sub DrawLineLoads(ByRef g As Graphics, MyL As List(Of MOD_LineLoads.LineLoad), MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
+    Public Sub DrawLineLoads(ByRef g As Graphics, MyL As List(Of LineLoads.LineLoad), MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
         Dim i As Integer
 
         For i = 0 To MyL.Count - 1
@@ -265,7 +265,7 @@ Partial Module MOD_DesignSection
             End Try
         Next
     End Sub
-    Public Sub DrawLineLoad(ByRef g As Graphics, MyL As MOD_LineLoads.LineLoad, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
+    Public Sub DrawLineLoad(ByRef g As Graphics, MyL As LineLoads.LineLoad, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, SCLLOAD As Double, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font)
         Dim x0 As Integer
         Dim y0 As Integer
         Dim SCLLOAD1 As Double = SCLLOAD
@@ -291,7 +291,7 @@ Partial Module MOD_DesignSection
 
         MyP.Color = Color.Red
         Dim Alfa As Double
-        Dim MarkerDs As DataSeriesSettings
+        Dim MarkerDs As GraphDrawing2.SeriesStyle
         ' If FindAnglefromX throws, Alfa stays 0 and the arrow is drawn at angle 0.
         Try
             Alfa = Mod_Math.FindAnglefromX(MyL.Px(MyStage), MyL.Pz(MyStage), 0, 0)
@@ -438,7 +438,7 @@ Partial Module MOD_DesignSection
         Dim ISUPb As Integer
         ISUPb = MyST.SurfaceL.GetUpperBound(0)
 
-        Dim XP(ISUPb) As Dpoint
+        Dim XP(ISUPb) As GraphDrawing2.DataPoint
 
 
         Dim Xa0 As Integer

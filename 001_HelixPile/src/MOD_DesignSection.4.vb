@@ -586,7 +586,7 @@ Partial Module MOD_DesignSection
     ''' </summary>
     Public Sub Draw_SoilCodeTableOnSide(ByRef g As Graphics, ByRef SC As SoilCodeDefaults.SoilCodeSet, ByRef CaseIndex As Integer, ByRef XoT As Integer, ByRef ZoT As Integer, ByRef TableWidth As Integer, ByRef FontSizeT As Integer, MyFontTitle As Font, MyFontCells As Font, ByRef UseFillColorB As Boolean, ByRef MyFillColor As Color, ByRef DS As DesignSection, ByRef MyN As Integer)
         Dim tmpS(,) As String
-        Dim SC2 As MOD_SoilCodes.General_SoilCode
+        Dim SC2 As SoilCodeDefaults.SoilCodeSet
         Dim HideAASHTO As Boolean
         Dim HideEurocode As Boolean
         Dim UseAASHTOdefs As Boolean

@@ -49,7 +49,7 @@ Module MOD_DownDrag
             DD.InitialDepth = Me.InitialDepth
             DD.TOL = Me.TOL 
             For Each p1 In Me.DP
-                DD.DP.Add(New Dpoint With {.X = p1.X, .Y = p1.Y})
+                DD.DP.Add(New GraphDrawing2.DataPoint With {.X = p1.X, .Y = p1.Y})
             Next
 
             Return DD
@@ -230,7 +230,7 @@ Module MOD_DownDrag
         ''' </summary>
         Public Shared Function GenerateTrapezoidalLoadGroupForDownDrag(ByRef STRP As StressPoint, ByRef Lneutral As Double) As TrapLoadGroup
             Dim TRPGrDD As New TrapLoadGroup
-            Dim MyTrapLoadList As New List(Of BasicLoadTrap)
+            Dim MyTrapLoadList As New List(Of Loads.StagedLoad)
             MyTrapLoadList = GenerateTrapezoidalLoadListForDownDrag(STRP, Lneutral)
             If MyTrapLoadList IsNot Nothing Then
                 TRPGrDD.myLoads.AddRange(MyTrapLoadList)
@@ -256,10 +256,10 @@ Module MOD_DownDrag
             ' No segment lies above Lneutral, so there is nothing to load.
             If iStart <= 0 Then Return Nothing
 
-            Dim MyLoadList As New List(Of BasicLoadTrap)
+            Dim MyLoadList As New List(Of Loads.StagedLoad)
             Dim dx As Double
             For i As Integer = 1 To iStart
-                Dim MyLoad As New BasicLoadTrap
+                Dim MyLoad As New Loads.StagedLoad
                 MyLoad.IsSameAllStages = True
                 MyLoad.ResetStages(0)
                 MyLoad.Li(0) = Lz(i - 1)

@@ -1201,8 +1201,8 @@ L0:
         N = PER.N1.GetUpperBound(0)
 
         If N < 2 Then Return True
-        Dim MyList As New List(Of Dpoint)
-        Dim PtemP As Dpoint
+        Dim MyList As New List(Of GraphDrawing2.DataPoint)
+        Dim PtemP As GraphDrawing2.DataPoint
         For i = 0 To N
             If PER.IsVAR(i) = True Then
                 PtemP.X = NV(PER.N1(i)).X

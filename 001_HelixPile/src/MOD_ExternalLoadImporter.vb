@@ -107,7 +107,7 @@ Module MOD_ExternalLoadImporter
         Public Function ReturnMinXY() As SlabReinforcement.SlabPoint
             If Items Is Nothing Then Return Nothing
             If Items.Count = 0 Then Return Nothing
-            Dim outV As New Node3D
+            Dim outV As New SlabReinforcement.SlabPoint
             outV.X = Items(0).PT.X
             outV.Y = Items(0).PT.Y
             If Items.Count > 0 Then
@@ -124,7 +124,7 @@ Module MOD_ExternalLoadImporter
         Public Function ReturnMaxXY() As SlabReinforcement.SlabPoint
             If Items Is Nothing Then Return Nothing
             If Items.Count = 0 Then Return Nothing
-            Dim outV As New Node3D
+            Dim outV As New SlabReinforcement.SlabPoint
             outV.X = Items(0).PT.X
             outV.Y = Items(0).PT.Y
             If Items.Count > 0 Then
@@ -410,9 +410,9 @@ Module MOD_ExternalLoadImporter
         Public Shared Sub ImportLoadsToDesignSections(ByRef P3 As Project3D_Deep, ByRef o As ExternalLoadImporter, ByVal OptAskFooting As Boolean)
             Dim cnt As Integer = -1
             Dim DSindex As Integer
-            Dim MinXY As Node3D = Nothing
-            Dim MaxXY As Node3D = Nothing
-            Dim MinMaxDifference As New Node3D
+            Dim MinXY As SlabReinforcement.SlabPoint = Nothing
+            Dim MaxXY As SlabReinforcement.SlabPoint = Nothing
+            Dim MinMaxDifference As New SlabReinforcement.SlabPoint
             Dim pcAreaX As Double, pcAreaY As Double
             ' The bounding box and centre are computed only in single-mat mode. Otherwise pcAreaX
             ' and pcAreaY stay 0 and the pile cap keeps the size set by SetDefault.
@@ -564,7 +564,7 @@ Module MOD_ExternalLoadImporter
                                 ' Set max stages to be the higher of currentStages or NumStage
                                 NumStage = Math.Max(NumStage, currentStages)
 
-                                Dim nd As New Node3D
+                                Dim nd As New SlabReinforcement.SlabPoint
                                 nd = e.PT.Clone
                                 If o.ImportToSingleMat = True AndAlso MinXY Is Nothing Then
                                     nd = MinMaxDifference.Clone
@@ -1298,7 +1298,7 @@ Module MOD_ExternalLoadImporter
                 Dim PointObject As ETABSv1.cPointObj = SapModel.PointObj
                 For Each jointName In jointNames
                     ' Create a structure to hold the joint coordinates
-                    Dim joint As New Node3D
+                    Dim joint As New SlabReinforcement.SlabPoint
 
                     ' Retrieve coordinates from ETABS
                     Dim ret0 As Integer = SapModel.PointObj.GetCoordCartesian(jointName, joint.X, joint.Y, joint.Z)

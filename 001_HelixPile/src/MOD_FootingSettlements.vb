@@ -81,11 +81,11 @@ Module MOD_FootingSettlements
                                     Optional ByRef nMax As Integer = 20) As MOD_HelicalPileResults.PYresponse
 
             'set soil transition condition
-            Dim tempUserCode As New MOD_SoilCodes.General_SoilCode
+            Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet
             Dim UniqueID As Integer = DS.Return_UserCodeIndex()
             MOD_SoilCodes.Reset_SoilCode(tempUserCode)
             DS.Return_TempUserCode(MyN, UniqueID, tempUserCode)
-            Dim B As New MOD_BoringClass.Boring(False)
+            Dim B As New BoringHelpers.Boring(False)
             B = DS.BoringAtX(x, MyN, MySoils)
 
             Dim MyQ As MOD_HelicalPileResults.PYresponse 'This holds the settlement-load response ready to build 
@@ -152,11 +152,11 @@ Module MOD_FootingSettlements
         End Function
         Public Function SetLateralK(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection) As Double
             'set soil transition condition
-            Dim tempUserCode As New MOD_SoilCodes.General_SoilCode
+            Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet
             Dim UniqueID As Integer = DS.Return_UserCodeIndex()
             MOD_SoilCodes.Reset_SoilCode(tempUserCode)
             DS.Return_TempUserCode(MyN, UniqueID, tempUserCode)
-            Dim B As New MOD_BoringClass.Boring(False)
+            Dim B As New BoringHelpers.Boring(False)
             B = DS.BoringAtX(x, MyN, MySoils)
 
             Dim MySL As MODsoils.Soil = SoilAt_XYZ(MyN, x, F.z, DS, B, MySoils, tempUserCode, True, False, False, False, Project3D)
@@ -852,7 +852,7 @@ Module MOD_FootingSettlements
             'get the mohr circle and find the YY of the failure plane conditions
             'First find the slope
             'y=m(x-x0)+y0
-            Dim FailurePt As Dpoint
+            Dim FailurePt As GraphDrawing2.DataPoint
             'special case when condition is near point p, then just use the surface Qcondition Ct
             If c.p = c.p0 Then
                 FailurePt.X = c.p

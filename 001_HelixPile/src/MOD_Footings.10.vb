@@ -240,12 +240,12 @@ Partial Module MOD_Footings
             Return MyList
         End Function
         Public Function IsWithinZone(ByRef xWall As Double, ByRef yWall As Double, ByRef THETAdeg As Double, ByRef PlusZone As Double, ByRef MinusZone As Double) As Boolean
-            Dim PointA, PointB As Node3D
+            Dim PointA, PointB As SlabReinforcement.SlabPoint
             ' The strip edges are offset perpendicular to the wall direction, by PlusZone on one
             ' side and MinusZone on the other.
             PointA = OffSetNode(xWall, yWall, 0, PlusZone, THETAdeg + 90, 0)
             PointB = OffSetNode(xWall, yWall, 0, -MinusZone, THETAdeg + 90, 0)
-            Dim MyNodes As List(Of Node3D)
+            Dim MyNodes As List(Of SlabReinforcement.SlabPoint)
             Dim ang As Double
             ' The plan outline used here is always the Bx by By rectangle, whatever Shape is.
             MyNodes = ReturnPlanNodeList(0)
@@ -273,18 +273,18 @@ Partial Module MOD_Footings
             End If
         End Function
         Public Function ReturnPlanNodeList(ByRef MyN As Integer) As List(Of SlabReinforcement.SlabPoint)
-            Dim MyList As New List(Of Node3D)
+            Dim MyList As New List(Of SlabReinforcement.SlabPoint)
             ' Corners of the Bx by By rectangle, rotated by THETA about the footing center; MyN
             ' does not affect the result.
-            MyList.Add(New Node3D With {.X = x + Bx / 2, .Y = y - By / 2, .Z = z})
-            MyList.Add(New Node3D With {.X = x + Bx / 2, .Y = y + By / 2, .Z = z})
-            MyList.Add(New Node3D With {.X = x - Bx / 2, .Y = y + By / 2, .Z = z})
-            MyList.Add(New Node3D With {.X = x - Bx / 2, .Y = y - By / 2, .Z = z})
+            MyList.Add(New SlabReinforcement.SlabPoint With {.X = x + Bx / 2, .Y = y - By / 2, .Z = z})
+            MyList.Add(New SlabReinforcement.SlabPoint With {.X = x + Bx / 2, .Y = y + By / 2, .Z = z})
+            MyList.Add(New SlabReinforcement.SlabPoint With {.X = x - Bx / 2, .Y = y + By / 2, .Z = z})
+            MyList.Add(New SlabReinforcement.SlabPoint With {.X = x - Bx / 2, .Y = y - By / 2, .Z = z})
             Mod_Math.Rotate_CoordinatesMult(MyList, x, y, Mod_Math.RAD(THETA))
             Return MyList
         End Function
         Public Function ReturnPlanVertexList(ByRef MyN As Integer) As List(Of Vertex)
-            Dim MyNode As New List(Of Node3D)
+            Dim MyNode As New List(Of SlabReinforcement.SlabPoint)
             MyNode = ReturnPlanNodeList(MyN)
             Mod_Math.Rotate_CoordinatesMult(MyNode, x, y, Mod_Math.RAD(THETA))
             Dim MyL As New List(Of Vertex)
@@ -453,7 +453,7 @@ Partial Module MOD_Footings
                         End If
                     Next
                 Next
-                For Each l As MOD_LineLoading.LinearLoad In MyLinearLoads
+                For Each l As LinearLoadModule.LinearLoad In MyLinearLoads
                     ' Linear loads with ForceType 1 add to X, 2 to Y and 0 to the axial load.
                     If l.ForceType = 1 Then
                         F += l.GetTotalLoad(MyN)
@@ -478,7 +478,7 @@ Partial Module MOD_Footings
                         F += l.FY(MyN)
                     Next
                 Next
-                For Each l As MOD_LineLoading.LinearLoad In MyLinearLoads
+                For Each l As LinearLoadModule.LinearLoad In MyLinearLoads
                     If l.ForceType = 2 Then
                         F += l.GetTotalLoad(MyN)
                     End If
@@ -503,7 +503,7 @@ Partial Module MOD_Footings
                         F += l.FZ(Math.Min(MyN, l.VAL.Count - 1))
                     Next
                 Next
-                For Each l As MOD_LineLoading.LinearLoad In MyLinearLoads
+                For Each l As LinearLoadModule.LinearLoad In MyLinearLoads
                     If l.ForceType = 0 Then
                         F += l.GetTotalLoad(MyN)
                     End If

@@ -12,7 +12,7 @@ Partial Module MOD_Footings
         ''' </summary>
         Public Function GetLoadGroupPlanCoordianate(ByRef L As LoadGroup) As SlabReinforcement.SlabPoint
 
-            Dim mynode As New Node3D
+            Dim mynode As New SlabReinforcement.SlabPoint
             mynode.X = L.X
             mynode.Y = L.Y
 
@@ -77,7 +77,7 @@ Partial Module MOD_Footings
             Dim nn As Integer
             nn = ptx.Count
 
-            Dim mylist As New List(Of Node3D)
+            Dim mylist As New List(Of SlabReinforcement.SlabPoint)
             'Generate long line covering all
             Dim MyDist As Double = 100000
             ' This builds a line through PTREF at ANGradref (radians), reaching 100000 each way.
@@ -234,7 +234,7 @@ Partial Module MOD_Footings
             'In this function we have to compute the pts PTSATVECTOR to compute vertical line distance 
             'and then define if the column is opposite or just on one side
 
-            Dim PTSATVECTOR As List(Of Node3D)
+            Dim PTSATVECTOR As List(Of SlabReinforcement.SlabPoint)
             ' AngREF is in degrees and is converted for the line search.
             PTSATVECTOR = ReturnListOfInterectionsAlongLinePath(New NODE With {.X = Me.x, .Y = Me.y}, RAD(AngREF))
             If PTSATVECTOR.Count = 0 Then
@@ -266,12 +266,12 @@ Partial Module MOD_Footings
             If id2 < id1 Then SwapValues(id1, id2)
 
             'DO FINAL SORT ID1->Main direction or(MIN-Y)->(MAX,Y)
-            Dim PTSATVECTORreverse As New List(Of Node3D)
+            Dim PTSATVECTORreverse As New List(Of SlabReinforcement.SlabPoint)
             PTSATVECTORreverse.Add(PTSATVECTOR(id1).Clone)
             PTSATVECTORreverse.Add(PTSATVECTOR(id2).Clone)
             Dim ang2 As Double = RAD(AngREF)
 
-            Dim PTrotated As New List(Of Node3D)
+            Dim PTrotated As New List(Of SlabReinforcement.SlabPoint)
             PTrotated.Add(PTSATVECTOR(id1).Clone)
             PTrotated.Add(PTSATVECTOR(id2).Clone)
             If AngREF <> 0 Then
@@ -367,7 +367,7 @@ Partial Module MOD_Footings
                 Optional OptDrawMesh As Boolean = False, Optional MySlabFEMresults As Integer = 0, Optional LAT_RES As Integer = 0)
 
 
-            Dim MyGraph As New GraphSetting
+            Dim MyGraph As New GraphDrawing2.GraphSettings
             Dim NewScale As Double
 
             Dim Deltax As Double = 5
@@ -401,7 +401,7 @@ Partial Module MOD_Footings
                 Optional OptDrawMesh As Boolean = False, Optional MySlabFEMresults As Integer = 0, Optional LAT_RES As Integer = 0,
                                                 Optional ShowStrips As Boolean = False, Optional ShowTopR As Boolean = False, Optional ShowBotR As Boolean = False, Optional SlabResultVis As Integer = 0, Optional ShowRnames As Boolean = False)
 
-            Dim MyGraph As New GraphSetting
+            Dim MyGraph As New GraphDrawing2.GraphSettings
             Dim NewScale As Double
 
             Dim Deltax As Double = 5
@@ -430,8 +430,8 @@ Partial Module MOD_Footings
 
         Public Sub DrawReportSideView(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef yMin As Double, ByRef yMax As Double, ByRef DS As DesignSection, ByRef MyDrawResults() As Boolean, ByVal OptShowYY As Boolean)
 
-            Dim MyI As ProjectInformation = DS.ProjectInfo
-            Dim Myg As GraphSetting
+            Dim MyI As ProjectInfoHelper.ProjectInfo2 = DS.ProjectInfo
+            Dim Myg As GraphDrawing2.GraphSettings
             Dim Xmin As Double 'Left
             Dim Xmax As Double ' Right
             Dim xc As Integer
@@ -489,7 +489,7 @@ Partial Module MOD_Footings
             If Me.IsActive(MyN) Then
                 IsComb = True
                 'draw resutls FOR PILE CAP
-                Dim LIST_PILES_PLAN_VIEW As New List(Of MODgraphs.GraphSetting)
+                Dim LIST_PILES_PLAN_VIEW As New List(Of GraphDrawing2.GraphSettings)
                 Dim LIST_ANGLES_PLAN_VIEW As New List(Of Integer)
                 Dim Shapex As Integer = (MyWidth / 10)
                 Dim Shapey As Integer = (Shapex / 2)

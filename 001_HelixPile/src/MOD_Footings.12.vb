@@ -310,21 +310,21 @@ Partial Module MOD_Footings
         ''' </summary>
         Public Function SetEnclosingPerimeter(ByRef FT As MOD_Footings.Footing) As List(Of GraphDrawing2.DataPoint)
 
-            Dim res As List(Of MODgraphs.Dpoint)
-            Dim Points As List(Of MODgraphs.Dpoint)
+            Dim res As List(Of GraphDrawing2.DataPoint)
+            Dim Points As List(Of GraphDrawing2.DataPoint)
             Dim PileIndex As List(Of Integer)
             Dim Xset As List(Of Double)
             Dim Yset As List(Of Double)
-            Dim res2 As List(Of MODgraphs.Dpoint)
-            Dim res3 As List(Of MODgraphs.Dpoint)
+            Dim res2 As List(Of GraphDrawing2.DataPoint)
+            Dim res3 As List(Of GraphDrawing2.DataPoint)
             Dim i As Integer
             Dim j As Integer
             Dim temp As Boolean
             Dim temp2 As Boolean
 
-            Dim temppoint As MODgraphs.Dpoint
+            Dim temppoint As GraphDrawing2.DataPoint
             '1 step get piles centres
-            Points = New List(Of MODgraphs.Dpoint)
+            Points = New List(Of GraphDrawing2.DataPoint)
             PileIndex = New List(Of Integer)
             Xset = New List(Of Double)
             Yset = New List(Of Double)
@@ -349,8 +349,8 @@ Partial Module MOD_Footings
 
             Xset.Sort()
             Yset.Sort()
-            res2 = New List(Of MODgraphs.Dpoint)
-            res3 = New List(Of MODgraphs.Dpoint)
+            res2 = New List(Of GraphDrawing2.DataPoint)
+            res3 = New List(Of GraphDrawing2.DataPoint)
 
 
             For i = 0 To Xset.Count - 1

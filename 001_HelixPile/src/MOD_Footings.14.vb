@@ -132,7 +132,7 @@ Partial Module MOD_Footings
         End Sub
         Public Function ReturnHeaderPlateCoordinatePath(ByRef MyI As ProjectInfoHelper.ProjectInfo2, IsCompression As Boolean, ByRef THETAfootDEG As Double) As List(Of SlabReinforcement.SlabPoint)
 
-            Dim NewPath As New List(Of Node3D)
+            Dim NewPath As New List(Of SlabReinforcement.SlabPoint)
             ' This is the half width. PlateB 12 with ConvDX 1 puts each edge 6 from the centre.
             Dim HW As Double = PlateB * MyI.ConvDX / 2
             Dim THIS_ZC As Double = MyPile.Z
@@ -148,10 +148,10 @@ Partial Module MOD_Footings
             ' The square is built aligned to the axes and then turned about the pile centre by the
             ' footing angle plus the pile's own rotation, both in degrees.
             Dim ThisTHETA As Double = RAD(THETAfootDEG + Me.localROT)
-            NewPath.Add(New Node3D With {.X = MyPile.X - HW, .Y = MyPile.Y - HW, .Z = THIS_ZC})
-            NewPath.Add(New Node3D With {.X = MyPile.X - HW, .Y = MyPile.Y + HW, .Z = THIS_ZC})
-            NewPath.Add(New Node3D With {.X = MyPile.X + HW, .Y = MyPile.Y + HW, .Z = THIS_ZC})
-            NewPath.Add(New Node3D With {.X = MyPile.X + HW, .Y = MyPile.Y - HW, .Z = THIS_ZC})
+            NewPath.Add(New SlabReinforcement.SlabPoint With {.X = MyPile.X - HW, .Y = MyPile.Y - HW, .Z = THIS_ZC})
+            NewPath.Add(New SlabReinforcement.SlabPoint With {.X = MyPile.X - HW, .Y = MyPile.Y + HW, .Z = THIS_ZC})
+            NewPath.Add(New SlabReinforcement.SlabPoint With {.X = MyPile.X + HW, .Y = MyPile.Y + HW, .Z = THIS_ZC})
+            NewPath.Add(New SlabReinforcement.SlabPoint With {.X = MyPile.X + HW, .Y = MyPile.Y - HW, .Z = THIS_ZC})
             If ThisTHETA <> 0 Then
                 Rotate_CoordinatesMult(NewPath, MyPile.X, MyPile.Y, ThisTHETA)
 

@@ -388,10 +388,10 @@ Partial Module MOD_Footings
                     k = SZ.Width / 2
                     g.DrawString(TXT, F, MyBrush, xText - k, yText)
                 Else
-                    Dim MyLoad As LoadGroup, XX As Node3D, dist As Double
+                    Dim MyLoad As LoadGroup, XX As SlabReinforcement.SlabPoint, dist As Double
                     Dim angle As Double
                     For Each MyLoad In Me.MyLoads
-                        XX = New Node3D
+                        XX = New SlabReinforcement.SlabPoint
                         XX = GetLoadGroupPlanCoordianate(MyLoad)
                         xText = MyXo + (XX.X - MyG.Xmin) * SCLP
                         yText = MyYo + (MyG.Ymax - XX.Y) * SCLP

@@ -68,7 +68,7 @@ Partial Module MOD_Footings
         End Sub
 
         Public Sub DrawLinearLoads(ByRef g As Graphics, ByRef Fcolor As Color, ByRef MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef SCLP As Double)
-            For Each MyL As MOD_LineLoading.LinearLoad In Me.MyLinearLoads
+            For Each MyL As LinearLoadModule.LinearLoad In Me.MyLinearLoads
                 DrawLinearLoadFooting(g, MyL, Fcolor, MyN, MyG, MyXo, MyYo, SCLP)
             Next
         End Sub
@@ -392,7 +392,7 @@ Partial Module MOD_Footings
 
             Dim my_q As Double = 0
             Dim SCLB As Double
-            Dim MySoil As New General_SoilCode
+            Dim MySoil As New SoilCodeDefaults.SoilCodeSet
             Reset_SoilCode(MySoil)
             ' The soil code must be filled for combination MyN before ReturnDesignPressure reads
             ' it.

@@ -88,7 +88,7 @@ Partial Module MOD_Footings
             For Each R0 In L
                 r = R0.R.D * GeneralInfo.ConvDX
                 Dim ccx As New List(Of Double), cxy As New List(Of Double), cxZ As New List(Of Double)
-                Dim ND As MOD_RC_Slab.Node3D
+                Dim ND As SlabReinforcement.SlabPoint
                 For Each ND In R0.N
                     ccx.Add(ND.X) : cxy.Add(ND.Y) : cxZ.Add(ND.Z)
                 Next

@@ -21,7 +21,7 @@ Partial Module MOD_Footings
             yP(1) = yP(0)
             yP(2) = y + By / 2
             yP(3) = yP(2)
-            Dim corners As List(Of Node3D)
+            Dim corners As List(Of SlabReinforcement.SlabPoint)
             Dim thetaRad As Double
             ' The footing's own THETA is applied about its centre first. Only after that are the
             ' points moved into the wall frame.
@@ -30,9 +30,9 @@ Partial Module MOD_Footings
                 Rotate_CoordinatesMult(xP, yP, x, y, thetaRad)
             End If
             If THETAdeg <> 0 Then TransformCoordinatesXref(xP, yP, xWall, yWall, THETAdeg, False)
-            corners = New List(Of Node3D)
+            corners = New List(Of SlabReinforcement.SlabPoint)
             For i = 0 To yP.GetUpperBound(0)
-                corners.Add(New Node3D With {.X = xP(i), .Y = yP(i), .Z = z})
+                corners.Add(New SlabReinforcement.SlabPoint With {.X = xP(i), .Y = yP(i), .Z = z})
             Next
             Return corners
         End Function
@@ -47,7 +47,7 @@ Partial Module MOD_Footings
             yP(0) = y
             If THETAdeg <> 0 Then TransformCoordinatesXref(xP, yP, xWall, yWall, THETAdeg, False)
             Min(MyN1, IsActive.GetUpperBound(0))
-            Return New Node3D With {.X = xP(0), .Y = yP(0), .Z = z}
+            Return New SlabReinforcement.SlabPoint With {.X = xP(0), .Y = yP(0), .Z = z}
         End Function
         ''' <summary>
         ''' Appends one stage at upper bound n and fills it from stage n - 1. This assumes the

@@ -164,7 +164,7 @@ Partial Module MOD_Footings
                         For Each nextChild As XmlNode In child.ChildNodes
                             Select Case nextChild.LocalName
                                 Case "LinearLoad"
-                                    Dim MyLinearLoad As New MOD_LineLoading.LinearLoad
+                                    Dim MyLinearLoad As New LinearLoadModule.LinearLoad
                                     MyLinearLoad.ReadFromXML(nextChild)
                                     MyLinearLoads.Add(MyLinearLoad)
                             End Select

@@ -11,9 +11,9 @@ Partial Module MOD_PileClass
             On Error GoTo L0
             'This routine draws p-y curve
             'Y ymax is also adjusted based on the PY curve
-            Dim P         As MODgraphs.GraphSetting
+            Dim P         As GraphDrawing2.GraphSettings
             Dim Xmin      As Double
-            Dim SR        As MODgraphs.DataSeriesSettings
+            Dim SR        As GraphDrawing2.SeriesStyle
             Dim MyScale   As Double
             Dim myXMAX    As Double
             Dim MyString  As String
@@ -303,10 +303,10 @@ L0:
         ''' </summary>
         Public Sub DrawSettlementPY_GraphOnly(ByRef MyN As Integer, ByRef g As Graphics, MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByVal AddYtitle As Integer)
             On Error GoTo L0
-            Dim P         As MODgraphs.GraphSetting
+            Dim P         As GraphDrawing2.GraphSettings
             Dim Xmin      As Double
             Dim Ymax      As Double
-            Dim SR        As MODgraphs.DataSeriesSettings
+            Dim SR        As GraphDrawing2.SeriesStyle
             Dim MyScale   As Double
             Dim myXMAX    As Double
             Dim MyString  As String

@@ -60,7 +60,7 @@ Partial Module MOD_Helical
                 Dim P(5) As PointF, pp(1) As PointF
                 Dim GP As GraphicsPath = New GraphicsPath, GrStart As PointF, GrEnd As PointF
                 Dim LinGrBrush As LinearGradientBrush
-                Dim Nodes As List(Of Node3D) = New List(Of Node3D)
+                Dim Nodes As List(Of SlabReinforcement.SlabPoint) = New List(Of SlabReinforcement.SlabPoint)
 
                 'draw pile from level = 0 until end depth
                 Dim Lenght As Integer = Li.Count
@@ -107,10 +107,10 @@ Partial Module MOD_Helical
                     ' floor. The first segment adds a node at distance 0 and every segment adds
                     ' one at its Lf. The fin generators read this profile.
                     If cons = 1 Then
-                        Nodes.Add(New Node3D With {.X = 0, .Y = BtS})
-                        Nodes.Add(New Node3D With {.X = Li(CInt(Index)).Lf, .Y = TtS})
+                        Nodes.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = BtS})
+                        Nodes.Add(New SlabReinforcement.SlabPoint With {.X = Li(CInt(Index)).Lf, .Y = TtS})
                     Else
-                        Nodes.Add(New Node3D With {.X = Li(CInt(Index)).Lf, .Y = TtS})
+                        Nodes.Add(New SlabReinforcement.SlabPoint With {.X = Li(CInt(Index)).Lf, .Y = TtS})
                     End If
 
 
@@ -224,7 +224,7 @@ Partial Module MOD_Helical
 
                                     End If
 
-                                    Dim FINNodesCappef As List(Of Node3D) = PFconfig.GenerateDrawNodesPileNH(Nodes, X, Z, PilePlan, AngleCon, LS, MyI, RAD(AnglePlan))
+                                    Dim FINNodesCappef As List(Of SlabReinforcement.SlabPoint) = PFconfig.GenerateDrawNodesPileNH(Nodes, X, Z, PilePlan, AngleCon, LS, MyI, RAD(AnglePlan))
 
                                     If FINNodesCappef.Count > 1 Then
                                         Dim GP1 As GraphicsPath = MOD_PileClass.Pile.GenerateGraphicsPathFromNode3D(FINNodesCappef, Xo, Yo, MyG)

@@ -162,7 +162,7 @@ Partial Module MOD_Helical
                     ' The hatch colour is read from the project-wide section list, using the same
                     ' NonHelicalIndex as the NonHelicalSections argument, so both lists must share
                     ' indexing.
-                    Dim myNonHelical1 As MOD_StoneColumn.StoneColumn = MOD_3D_Project.Project3D.StoneColumnSections(Li(myIndex).NonHelicalIndex)
+                    Dim myNonHelical1 As StoneColumnCalculator.StoneColumn = MOD_3D_Project.Project3D.StoneColumnSections(Li(myIndex).NonHelicalIndex)
                     Dim MySoil1 As MODsoils.Soil = MOD_3D_Project.Project3D.Soils(myNonHelical1.MyZone.GetSoilIndexAtStage(0, 1))
                     MY_HATCH = New HatchBrush(HatchStyle.DottedDiamond, MySoil1.Color)
                     g.FillPath(MY_HATCH, MyPath)

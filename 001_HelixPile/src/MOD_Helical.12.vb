@@ -494,7 +494,7 @@ Partial Module MOD_Helical
 
                 'External Pipe
                 If HA.HasExternalPipe Then
-                    Dim SBX As SteelBeam
+                    Dim SBX As SteelBeamXml.SteelBeamSection
                     SBX.D = HA.ExternalPipe.Dp
                     SBX.tP = HA.ExternalPipe.Tp
                     SBX.Type = 1 'Tubolare
@@ -512,7 +512,7 @@ Partial Module MOD_Helical
                     CopySections(HA.RC, RC)
 
                     'First generates the DEtailed Section
-                    Dim MyDS As New ConcreteDetailedSection
+                    Dim MyDS As New SectionAnalysis.SectionState
                     MyDS.GRP = New Drawing2D.GraphicsPath
                     MyDS.SetFromConcreteSection(RC, 0, True, False, True, 0, RC.IsBeam, 1, Concrete, RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
 
@@ -535,7 +535,7 @@ Partial Module MOD_Helical
                     ' SectionType values other than 0, 1 and 2 draw no shaft steel and register no
                     ' shaft detection.
                     Case 0
-                        Dim SBX As SteelBeam
+                        Dim SBX As SteelBeamXml.SteelBeamSection
                         SBX.D = HA.Dp
                         SBX.tP = HA.Tp
                         SBX.Type = 1 'Tubolare
@@ -543,7 +543,7 @@ Partial Module MOD_Helical
                         Draw_SteelBeamSection(SBX, 0, g, SCL, X2, Y2, Color.Red, Color.Empty, False, 0, False, Color.Black, ShaftDetect)
 
                     Case 2 'Hea
-                        Dim SBX As SteelBeam
+                        Dim SBX As SteelBeamXml.SteelBeamSection
                         SBX.D = HA.Dp
                         SBX.tP = HA.Tp
                         SBX.Type = 6
@@ -552,7 +552,7 @@ Partial Module MOD_Helical
 
                     ' Type 2 with flange width equal to the depth and every thickness set to Tp.
                     Case 1
-                        Dim SBX As SteelBeam
+                        Dim SBX As SteelBeamXml.SteelBeamSection
                         SBX.D = HA.Dp
                         SBX.bf = HA.Dp
                         SBX.tf = HA.Tp

@@ -326,7 +326,7 @@ Partial Module MOD_Helical
         End Sub
 
         Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef LOADTYPE As Integer, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef FS_SHAFT As Double) As Object
-            Dim TMPCODE As New General_SoilCode, TC As Integer
+            Dim TMPCODE As New SoilCodeDefaults.SoilCodeSet, TC As Integer
             'Created to generate FIGs ONLY, not for Design
             TMPCODE.ResetCases(0)
             TC = DS.Return_UserCodeIndex()

@@ -150,7 +150,7 @@ Partial Module MOD_Helical
 
         'Axial Stiffness based on Eff Area method
         Public Function Kaxial_NH(ByRef NH As Object, ByRef tempL As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LoadType As Integer, Optional ByVal nonprismatic As Boolean = False, Optional ByVal rescalefactor As Single = 1) As Double
-            Dim tempCS As New MOD_ConcreteSections.ConcreteSection(1)
+            Dim tempCS As New SectionModule.ConcreteSection(1)
             If nonprismatic Then
                 tempCS = NH.getConcreteSection(True, rescalefactor)
             Else

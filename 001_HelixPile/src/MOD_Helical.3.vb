@@ -407,7 +407,7 @@ Partial Module MOD_Helical
                 ' SPT counts start at -1 rather than 0.
                 Me.MyNSPT(i) = -1
                 Me.MyNSPT_TENS(i) = -1
-                Me.MyXML(i) = New MOD_XmlResults.MyXML_Result
+                Me.MyXML(i) = New FormulaFormatting.FractionBuilder
 
 
             Next

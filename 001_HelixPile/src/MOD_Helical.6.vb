@@ -321,7 +321,7 @@ err1:
         Public Function ReturnCoordinatePath(ByRef offSetX As Double, ByRef offsetY As Double, ByRef convDX As Double, ByRef THETArad As Double) _
             As List(Of SlabReinforcement.SlabPoint)
             Dim Rp, L As Double
-            Dim ExternalPipePath As New List(Of Node3D)
+            Dim ExternalPipePath As New List(Of SlabReinforcement.SlabPoint)
             If HasExternalPipe = True Then
                 Rp = ExternalPipe.Dp * 0.5 * convDX
                 'exteranl pipe
@@ -345,7 +345,7 @@ err1:
                 End Select
             End If
 
-            For Each N As Node3D In ExternalPipePath
+            For Each N As SlabReinforcement.SlabPoint In ExternalPipePath
 
             Next
             Return ExternalPipePath
@@ -359,7 +359,7 @@ err1:
         Public Sub ParametrizationConcreteDetailedSection(ConcCodeIndex As Integer)
 
             Dim PHI_MAT As Double
-            DetailedSection = New MOD_ConcreteDetailSection.ConcreteDetailedSection
+            DetailedSection = New SectionAnalysis.SectionState
 
             PHI_MAT = GFRP_DesignCode.Return_PHI_MAT(True, True) 'to design
 
@@ -371,13 +371,13 @@ err1:
             DetailedSection.GenerateEnvelope(RebarSteel, Concrete, RC, ConcreteCodes(ConcCodeIndex), PHI_MAT, Project3D.GeneralInfo, False, False, 0)
 
 
-            Dim SC As MOD_ConcreteSections.ConcreteSection = New MOD_ConcreteSections.ConcreteSection(1)
+            Dim SC As SectionModule.ConcreteSection = New SectionModule.ConcreteSection(1)
             Dim Ismatrixarray As Boolean
             RC.Copy(SC)
             SC.SetFcFy(Concrete, RebarSteel)
             SC.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
 
-            DetailedSectionYY = New ConcreteDetailedSection
+            DetailedSectionYY = New SectionAnalysis.SectionState
             DetailedSectionYY.SetFromConcreteSection(SC, PI / 2, True, True, True, 0, True, 2,
                                             Concrete, RebarSteel, Project3D.GeneralInfo)
             ' Stays True when there are no steel beams or every beam has type 1 or 5. In that case

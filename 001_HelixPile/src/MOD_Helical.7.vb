@@ -25,7 +25,7 @@ Imports DeepExLinkCsharp
 Partial Module MOD_Helical
     Partial Public Class Helical_Pile
         Public GeneralType As Integer = 0 'Define cuando se considera redundante en el prgrama 1=Timber,2=Micropile
-        Public Li As List(Of Lsection) = New List(Of MOD_Helical.Lsection)
+        Public Li As List(Of Lsection) = New List(Of Lsection)
         Public LrcONLY As Double = 0
         Public MyTipPlate As New HelicPlatePositioned
         Public PileTipPlugCondition As Integer = 0

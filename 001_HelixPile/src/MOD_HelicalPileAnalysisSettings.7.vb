@@ -27,7 +27,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             End If
             If DS.Stages(MyN).UseMultipleCodes Then
                 Dim mycode As Integer = DS.Return_UserCodeIndex
-                Dim SCO As New General_SoilCode
+                Dim SCO As New SoilCodeDefaults.SoilCodeSet
                 SCO.ResetCases()
                 DS.Return_TempUserCode(MyN, mycode, SCO)
                 If SCO.HasAASHTOdefs = False Then
@@ -85,7 +85,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
 
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim mycode As Integer = DS.Return_UserCodeIndex
-                    Dim SC As New General_SoilCode
+                    Dim SC As New SoilCodeDefaults.SoilCodeSet
                     SC.ResetCases()
                     ' The temporary code is read at case 0 and factor combination 0, not at the
                     ' stage's selected case and RcombPiles.
@@ -460,7 +460,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             IgnoreGeorgiadisCorrect = False
             EstimatePropertiesFromSPTOrCPT = False
             IncludePdeltaEffects = False
-            Dim MyI As ProjectInformation = GeneralInfo()
+            Dim MyI As ProjectInfoHelper.ProjectInfo2 = GeneralInfo()
             SetDefaultPY(MyI)
             SetDefaultPYmult()
         End Sub

@@ -298,10 +298,10 @@ Partial Module MOD_HelicalPileAnalysisSettings
         Dim M, k As XmlNode
         Dim i As Integer
         Dim XMLchildlist As System.Xml.XmlNodeList
-        Dim dp As Dpoint
+        Dim dp As GraphDrawing2.DataPoint
         ' Replaces whatever list the caller passed, so the result is never Nothing, even when the
         ' element holds no points.
-        s = New List(Of Dpoint)
+        s = New List(Of GraphDrawing2.DataPoint)
         s.Clear()
         For Each M In xL.ChildNodes
 

@@ -794,7 +794,7 @@ Module MOD_HelicalPileResults
 
             ReDim MyXML(iUB)
             For i = 0 To iUB
-                MyXML(i) = New MOD_XmlResults.MyXML_Result
+                MyXML(i) = New FormulaFormatting.FractionBuilder
             Next
             MyTipPlate = New MOD_Helical.HelicPlateResults
             MyTipPlate.RedimStages(iUB)
@@ -831,10 +831,10 @@ Module MOD_HelicalPileResults
 
             ' New group objects replace the old ones. Any reference held elsewhere still points to
             ' the old results.
-            Pz_Group = New MOD_PYred.PYred
-            Py_Group = New MOD_PYred.PYred
-            Px_Group = New MOD_PYred.PYred
-            Pz_Bearing_Group = New MOD_PYred.PYred
+            Pz_Group = New LoadAnalysis.LoadSeries
+            Py_Group = New LoadAnalysis.LoadSeries
+            Px_Group = New LoadAnalysis.LoadSeries
+            Pz_Bearing_Group = New LoadAnalysis.LoadSeries
         End Sub
 
 
@@ -1375,7 +1375,7 @@ Module MOD_HelicalPileResults
 
         Public Sub DrawTorqueGraph(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptShowCAP As Boolean, ByRef AddYtitle As Integer, ByRef AddXoffset As Integer, ByRef SP As MOD_PileClass.Pile)
 
-            Dim MyGrdPrms As MODgraphs.GraphSetting
+            Dim MyGrdPrms As GraphDrawing2.GraphSettings
             Dim Xmin As Double
             'Draw grid
             On Error GoTo L0

@@ -38,7 +38,7 @@ Partial Friend Module MOD_ImportDingo
             'add a dummy boring if not existing
             If P3.Borings.Count = 1 Then
                 'we need to create a new
-                Dim MyBor = New MOD_BoringClass.Boring(False)
+                Dim MyBor = New BoringHelpers.Boring(False)
                 MyBor.Name = "B1"
                 MyBor.MyLayers(1).Ko = 0.5
                 P3.Borings.Add(MyBor)
@@ -182,7 +182,7 @@ Partial Friend Module MOD_ImportDingo
                     End If
                     With P3.DesignSections(iDS)
 
-                        Dim BID As Integer = MOD_BoringClass.Boring.ReturnIndexFromName(P3.Borings, newPile.MyPile.Name) 'assume single single boring project
+                        Dim BID As Integer = BoringHelpers.Boring.ReturnIndexFromName(P3.Borings, newPile.MyPile.Name) 'assume single single boring project
                         ' Any lookup result below 1 falls back to boring 1.
                         .BoringIndex = Math.Max(1, BID)
                         ' A negative head elevation with a positive boring top is taken as

@@ -16,7 +16,7 @@ Partial Module MOD_ImportDingo
             Dim iType As Integer = 0
             Dim cs As New ConcreteSection(iType)
             Dim secType As Integer
-            Dim sb As New SteelBeam
+            Dim sb As New SteelBeamXml.SteelBeamSection
             sb.Type = 0
             If p.Material.ToLower.StartsWith("conc") Then
                 rebarMaterial = True
@@ -210,7 +210,7 @@ Partial Module MOD_ImportDingo
                                         ' 2.5 cm wall, which is a solid bar. It replaces the
                                         ' standard rebars through UseUserRebars.
                                         Dim rfl As New ReinforcementLayer
-                                        Dim sb1 As New SteelBeam
+                                        Dim sb1 As New SteelBeamXml.SteelBeamSection
                                         InterfaceAdditionalFunctions.CalculateSteelbeamPipe(sb1, 5, 2.5)
                                         sb1.Fy = 550
                                         sb1.E = Steel(0).E
@@ -396,7 +396,7 @@ Partial Module MOD_ImportDingo
                     Dim nLayers As Integer = Math.Max(CInt(length / 3.66), 1)
                     For il = 1 To nLayers
                         Dim cstp As New ConcreteSection(0)
-                        Dim baseSec As New SteelBeam
+                        Dim baseSec As New SteelBeamXml.SteelBeamSection
                         baseSec.Fy = Steel(0).Fb
                         baseSec.E = Steel(0).E
                         Dim sectionDia As Double = 24 + (il - 1) * 2.5

@@ -418,7 +418,7 @@ Partial Public Class DingoImporter
                 ' negative pressure.
                 Dim uW As Double = (pph - depth) * gw
 
-                envelope.PT.Add(New MODgraphs.Dpoint With {.X = uW, .Y = ground + groundElevation})
+                envelope.PT.Add(New GraphDrawing2.DataPoint With {.X = uW, .Y = ground + groundElevation})
 
             Next
 

@@ -152,7 +152,7 @@ Partial Module MOD_ImportDingo
             ' Existing logs are dropped before the input is checked, so a file without CPT points
             ' leaves the project with none.
             If P3.CPTlogs Is Nothing Then
-                P3.CPTlogs = New List(Of CPTlog)
+                P3.CPTlogs = New List(Of CptAnalysis.CptSounding)
             Else
                 P3.CPTlogs.Clear()
             End If
@@ -174,7 +174,7 @@ Partial Module MOD_ImportDingo
                 Dim locationName As String = group.Key
                 If String.IsNullOrWhiteSpace(locationName) Then Continue For
                 ' Create a new CPT log
-                Dim myCPT As New CPTlog(2)
+                Dim myCPT As New CptAnalysis.CptSounding(2)
                 myCPT.Name = locationName
                 myCPT.WaterDepth = 0
                 myCPT.nKT = 15
@@ -420,7 +420,7 @@ Partial Module MOD_ImportDingo
                                        ByRef P3 As Project3D_Deep)
             ' The profiles are replaced even when there are no tests, and any exception during
             ' parsing leaves this empty list in place.
-            P3.SuProfiles = New List(Of SuProfile)
+            P3.SuProfiles = New List(Of ProfileStore.Profile)
             ' Import Triaxial Test results to SuProfile
             If d.TriaxialTests Is Nothing OrElse d.TriaxialTests.Count = 0 Then Exit Sub
             Try
@@ -441,7 +441,7 @@ Partial Module MOD_ImportDingo
                 End If
             End If
 
-            Dim SuProfiles As New List(Of SuProfile)
+            Dim SuProfiles As New List(Of ProfileStore.Profile)
 
             ' Group samples by location ID
             Dim groupedResults = dingoTriaxialResults.GroupBy(Function(s) s.LocationId)
@@ -451,7 +451,7 @@ Partial Module MOD_ImportDingo
                 If String.IsNullOrWhiteSpace(locationName) Then Continue For
 
                 ' Create a new profile for each borehole
-                Dim SuProfile As New SuProfile(True)
+                Dim SuProfile As New ProfileStore.Profile(True)
                 SuProfile.Name = locationName
 
 

@@ -160,7 +160,7 @@ Partial Module MOD_ImportDingo
                 LoadTestRecordsLat = Nothing
                 ' Unlike the text import, the Excel import also clears any existing CPT logs and
                 ' SPT records before adding the imported ones.
-                P3.CPTlogs = New List(Of CPTlog)
+                P3.CPTlogs = New List(Of CptAnalysis.CptSounding)
                 P3.SPT_Records = New List(Of SPT_Record)
                 NonHelicalSections.Clear()
 

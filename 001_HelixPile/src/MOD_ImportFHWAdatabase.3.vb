@@ -633,7 +633,7 @@ Partial Module MOD_ImportFHWAdatabase
         Dim cptgrouped = projectData.CPTData.GroupBy(Function(c) c.ExplorationName)
 
         ' Initialize cptlog structure
-        P3.CPTlogs = New List(Of CPTlog)
+        P3.CPTlogs = New List(Of CptAnalysis.CptSounding)
 
         ' =====  Extract Groundwater Table as Single Double Value =====
         Dim groundwaterDepth As Double = 3.0  ' Default groundwater depth in meters
@@ -688,7 +688,7 @@ Partial Module MOD_ImportFHWAdatabase
                 cptIndex += 1
 
                 ' Create CPT log with consistent Name handling
-                Dim logEntry As New CPTlog(P3.GeneralInfo.UnitSystem)
+                Dim logEntry As New CptAnalysis.CptSounding(P3.GeneralInfo.UnitSystem)
                 logEntry.Name = explorationGroup.Key  ' Use the grouping key as name
                 logEntry.Name = logEntry.Name.TrimEnd(" "c)  ' Trim any trailing spaces
 

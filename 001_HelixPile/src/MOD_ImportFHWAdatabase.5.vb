@@ -160,7 +160,7 @@ Partial Module MOD_ImportFHWAdatabase
             ds.MyInfo.UnitSystem = 2
             ResetProjectInfo(ds.MyInfo, 2)
             ' Configure surface line
-            ds.Stages(0).SurfaceL = New Dpoint(1) {}
+            ds.Stages(0).SurfaceL = New GraphDrawing2.DataPoint(1) {}
             ds.Stages(0).SurfaceL(0).X = ds.ProjectInfo.Left
             ds.Stages(0).SurfaceL(1).X = ds.ProjectInfo.Right
             ds.Stages(0).SurfaceL(0).Y = GLvlX
@@ -203,7 +203,7 @@ Partial Module MOD_ImportFHWAdatabase
             ds.MySupportConcCodeALL = ds.ConcCodeIndex
             ' Apply settings
             ds.UseCustomLineMode = False
-            ds.LayerLines = New List(Of ModBorings.SurfaceLine)
+            ds.LayerLines = New List(Of SurfaceLineModule.SurfaceLine)
             ds.ApplyAxialGeoSuggestedSettings()
 
 

@@ -356,7 +356,7 @@ Partial Module MOD_ImportFHWAdatabase
     Private Function CreateSteelHPileSection(ByVal foundation As FHWAFoundation, ByVal targetUnitSystem As Integer) As ConcreteSection
         Try
             Dim sec As New ConcreteSection(0)
-            Dim myBeam As New SteelBeam
+            Dim myBeam As New SteelBeamXml.SteelBeamSection
 
             ' Fy and E start from Steel(0). Database or FHWA values overwrite them below.
             myBeam.Fy = Steel(0).Fb

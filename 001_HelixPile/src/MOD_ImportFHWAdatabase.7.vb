@@ -15,7 +15,7 @@ Partial Module MOD_ImportFHWAdatabase
             Dim section As New ConcreteSection(0)
 
             ' Create steel beam object with default steel properties
-            Dim steelBeam As New SteelBeam()
+            Dim steelBeam As New SteelBeamXml.SteelBeamSection()
             steelBeam.Fy = Steel(0).Fb  ' Default steel yield strength
             ' The modulus is capped at 200100 both here and when it is taken from the data, so the
             ' beam never exceeds that value.
@@ -671,7 +671,7 @@ Partial Module MOD_ImportFHWAdatabase
             Dim section As New ConcreteSection(0)
 
             ' Create steel beam object with default steel properties
-            Dim steelBeam As New SteelBeam()
+            Dim steelBeam As New SteelBeamXml.SteelBeamSection()
             steelBeam.Fy = Steel(0).Fb  ' Default steel yield strength
             ' Unlike the steel pipe path, no 200100 cap is applied to the modulus here, neither to
             ' the default nor to the data value.

@@ -411,7 +411,7 @@ Partial Module MOD_ImportFHWAdatabase
             ' Create sections with a 2.5 cm diameter step per section
             For i As Integer = 1 To numberOfSections
                 Dim myConc As New ConcreteSection(0)
-                Dim mySteel As MOD_SteelBeams.SteelBeam = Nothing
+                Dim mySteel As SteelBeamXml.SteelBeamSection = Nothing
                 mySteel.Fy = Steel(0).Fb
                 mySteel.E = Steel(0).E
 

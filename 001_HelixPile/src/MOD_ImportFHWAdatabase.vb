@@ -37,7 +37,7 @@ Partial Module MOD_ImportFHWAdatabase
         ' The soil and boring loops below start at index 1. Entry 0 is never treated as an
         ' imported soil or boring.
         P3.Borings.Clear()
-        P3.CPTlogs = New List(Of CPTlog)
+        P3.CPTlogs = New List(Of CptAnalysis.CptSounding)
         P3.SPT_Records = New List(Of SPT_Record)
 
         ImportBoringDataFromFHWAEnhanced(projectData, P3)

@@ -1647,7 +1647,7 @@ Module MOD_NewDrawingFunctions
                                              ByRef DP As DetectionPath,
                                              ByRef MySP As Helical_Pile)
             Dim i As Integer
-            Dim MyL As BasicLoadTrap = MyLoads.Combinations(myloadsIndex)
+            Dim MyL As Loads.StagedLoad = MyLoads.Combinations(myloadsIndex)
             Dim myP As New Pen(Color.DimGray)
             Dim myB As New SolidBrush(Color.Red)
             Dim Ratio_X As Double = MyG.ScaleX

@@ -13,7 +13,7 @@ Partial Module MOD_PileClass
             '************************************************************************************************************
             'Setup new graph for this plot
             '************************************************************************************************************
-            Dim GS As New GraphSetting
+            Dim GS As New GraphDrawing2.GraphSettings
             Dim Xmax, Xmin As Double
             Dim ResultString As String
             Dim xloc, yloc As Integer

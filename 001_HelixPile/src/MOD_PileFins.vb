@@ -390,14 +390,14 @@ Module MOD_PileFins
         ''' </summary>
         Function GenerateDrawNodesPileNH(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
-            Dim NodesFIN As List(Of Node3D)
+            Dim NodesFIN As List(Of SlabReinforcement.SlabPoint)
             NodesFIN = GenerateDrawNodePositionsNHfull(PileNodes, MyI, LSTART, LOCAL_PILE_ROT_RAD)
             If NodesFIN Is Nothing Then Return NodesFIN
             'Finally use the shifting and rotation point, if any
             If (FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD) <> 0 Then
                 'rotation 
                 If FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD <> 0 Then
-                    For Each nd As Node3D In NodesFIN
+                    For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                         ' Scaling X by the cosine of the total rotation draws the fin as seen from
                         ' the side: 60 degrees halves the width and 90 degrees collapses it to a
                         ' line.
@@ -413,7 +413,7 @@ Module MOD_PileFins
                 Mod_Math.Rotate_CoordinatesMult(NodesFIN, sx, sy, ANGLE_ROT)
             End If
             'shift by PileX, PileZ
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.X += PileX
                 nd.Y += PileZ
             Next
@@ -426,23 +426,23 @@ Module MOD_PileFins
         ''' </summary>
         Function GenerateDrawNodePositionsNHfull(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
-            Dim NodesFIN As New List(Of Node3D)
+            Dim NodesFIN As New List(Of SlabReinforcement.SlabPoint)
             Select Case PROFILE_TYPE
                 Case PROF_RECT
-                    NodesFIN.Add(New Node3D With {.X = 0, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = D * MyI.ConvDX, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = D * MyI.ConvDX, .Y = L * MyI.ConvDX})
-                    NodesFIN.Add(New Node3D With {.X = 0, .Y = L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = D * MyI.ConvDX, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = D * MyI.ConvDX, .Y = L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = L * MyI.ConvDX})
                 Case PROF_USER
                     If PT.Count <= 1 Then Return Nothing
                     ' A user profile whose first or last point has a nonzero size is closed back
                     ' to X = 0 at that depth, so the outline starts and ends on the axis.
-                    If PT(0).Z > 0 Then NodesFIN.Add(New Node3D With {.X = 0, .Y = PT(0).X * MyI.ConvDX})
-                    For Each pti As Node3D In PT
-                        NodesFIN.Add(New Node3D With {.X = pti.Z * MyI.ConvDX, .Y = pti.X * MyI.ConvDX})
+                    If PT(0).Z > 0 Then NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = PT(0).X * MyI.ConvDX})
+                    For Each pti As SlabReinforcement.SlabPoint In PT
+                        NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = pti.Z * MyI.ConvDX, .Y = pti.X * MyI.ConvDX})
                     Next
                     Dim ENDpt As Integer = PT.Count - 1
-                    If PT(ENDpt).Z > 0 Then NodesFIN.Add(New Node3D With {.X = 0, .Y = PT(ENDpt).X * MyI.ConvDX})
+                    If PT(ENDpt).Z > 0 Then NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = PT(ENDpt).X * MyI.ConvDX})
             End Select
             'divide as per BasePile
             'ONLY for "PROF_RECT" and for NH pile
@@ -450,7 +450,7 @@ Module MOD_PileFins
             ' LBase holds the position along the pile of every outline point and must stay
             ' index-aligned with NodesFIN. Every insert below goes into both lists at the same
             ' index.
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.Y += LSTART
                 LBase.Add(nd.Y)
             Next
@@ -469,7 +469,7 @@ Module MOD_PileFins
                         Dim xjp1 = PileNodes(i2).X
                         'verify if found section to split is between the next profile Y and not beyond it [ID+1]
                         If Math.Round(LBase(ID), 4) <> Math.Round(xjp1, 4) Then
-                            Dim ph As New Node3D
+                            Dim ph As New SlabReinforcement.SlabPoint
                             ph.Y = L
                             'interpolate value of X along LBase(ID,ID+1)
 
@@ -481,7 +481,7 @@ Module MOD_PileFins
                 End If
             Next
             'change sign to the Y of the PT nodefin in order to be drawn according to a direct system with Down=pozitive 
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 ' This runs after the splitting so that inserted points, whose Y was set from
                 ' positive pile positions, are flipped as well.
                 nd.Y *= -1
@@ -511,21 +511,21 @@ Module MOD_PileFins
         ''' </summary>
         Function GenerateDrawNodePositionsNHEndPlate(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
-            Dim NodesFIN As New List(Of Node3D)
+            Dim NodesFIN As New List(Of SlabReinforcement.SlabPoint)
             Select Case PROFILE_TYPE
                 Case PROF_RECT
-                    NodesFIN.Add(New Node3D With {.X = D * MyI.ConvDX, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = D * MyI.ConvDX, .Y = L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = D * MyI.ConvDX, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = D * MyI.ConvDX, .Y = L * MyI.ConvDX})
                 Case PROF_USER
                     If PT.Count <= 1 Then Return Nothing
-                    For Each pti As Node3D In PT
-                        NodesFIN.Add(New Node3D With {.X = pti.Z * MyI.ConvDX, .Y = pti.X * MyI.ConvDX})
+                    For Each pti As SlabReinforcement.SlabPoint In PT
+                        NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = pti.Z * MyI.ConvDX, .Y = pti.X * MyI.ConvDX})
                     Next
             End Select
             'divide as per BasePile
             'ONLY for "PROF_RECT" and for NH pile
             Dim LBase As New List(Of Double)
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.Y += LSTART
                 LBase.Add(nd.Y)
             Next
@@ -544,7 +544,7 @@ Module MOD_PileFins
                         Dim xjp1 = PileNodes(i2).X
                         'verify if found section to split is between the next profile Y and not beyond it [ID+1]
                         If Math.Round(LBase(ID), 4) <> Math.Round(xjp1, 4) Then
-                            Dim ph As New Node3D
+                            Dim ph As New SlabReinforcement.SlabPoint
                             ph.Y = L
                             'interpolate value of X along LBase(ID,ID+1)
 
@@ -556,7 +556,7 @@ Module MOD_PileFins
                 End If
             Next
             'change sign to the Y of the PT nodefin in order to be drawn according to a direct system with Down=pozitive 
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.Y *= -1
             Next
             'Mirror the NodesFIN for the else part of the user defined if
@@ -585,7 +585,7 @@ Module MOD_PileFins
         ''' </summary>
         Function GenerateDrawNodesPileTFlangeExact(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyF As PileFinConfiguration, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
-            Dim NodesFIN As List(Of Node3D)
+            Dim NodesFIN As List(Of SlabReinforcement.SlabPoint)
             'for tflanges the origin should be at pile wall and in a direct coord system (positive = Down)
             NodesFIN = GenerateDrawNodePositionsNHEndPlate(PileNodes, MyI, LSTART, LOCAL_PILE_ROT_RAD)
             If NodesFIN Is Nothing Then Return NodesFIN
@@ -593,7 +593,7 @@ Module MOD_PileFins
             If (FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD) <> 0 Then
                 'rotation 
                 If FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD <> 0 Then
-                    For Each nd As Node3D In NodesFIN
+                    For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                         nd.X *= Math.Cos(FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD)
                     Next
                 End If
@@ -609,7 +609,7 @@ Module MOD_PileFins
             'add the points shifted by R·cos(theta)
 
             Dim ALPHAHVRAD As Double = FIN_ROTATION_RAD - Math.PI / 2
-            Dim FinalFinNodes As New List(Of Node3D)
+            Dim FinalFinNodes As New List(Of SlabReinforcement.SlabPoint)
 
             'this must be handled with reference to LOCAL_PILE_ROT_RAD=0
             If Math.Round(Math.Abs(Math.Cos(ALPHAHVRAD)), 3) = 0 Then
@@ -621,7 +621,7 @@ Module MOD_PileFins
                 ' direction. The copy is walked backwards so the two sides join into one closed
                 ' outline.
                 For i As Integer = NodesFIN.Count - 1 To 0 Step -1
-                    FinalFinNodes.Add(New Node3D With {.X = NodesFIN(i).X - t * MyI.ConvDX * Math.Sin(ALPHAHVRAD), .Y = NodesFIN(i).Y})
+                    FinalFinNodes.Add(New SlabReinforcement.SlabPoint With {.X = NodesFIN(i).X - t * MyI.ConvDX * Math.Sin(ALPHAHVRAD), .Y = NodesFIN(i).Y})
                 Next
             Else
                 'the fin X must be shifted along the direction of the beam
@@ -631,16 +631,16 @@ Module MOD_PileFins
                 ' ConvDX = 1, FIN_ROTATION_RAD = 90 degrees and a vertical pile give offsets of
                 ' ±0.1 in X and none in Y.
                 For i As Integer = 0 To NodesFIN.Count - 1
-                    FinalFinNodes.Add(New Node3D With {.X = NodesFIN(i).X - BfSIN * Math.Cos(ALPHAHVRAD) * Math.Sin(ANGLE_PILE_VRAD), .Y = NodesFIN(i).Y + BfSIN * Math.Cos(ALPHAHVRAD) * Math.Cos(ANGLE_PILE_VRAD)})
+                    FinalFinNodes.Add(New SlabReinforcement.SlabPoint With {.X = NodesFIN(i).X - BfSIN * Math.Cos(ALPHAHVRAD) * Math.Sin(ANGLE_PILE_VRAD), .Y = NodesFIN(i).Y + BfSIN * Math.Cos(ALPHAHVRAD) * Math.Cos(ANGLE_PILE_VRAD)})
                 Next
                 ' The second side runs in reverse so its end meets the start of the first side,
                 ' closing the outline.
                 For i As Integer = NodesFIN.Count - 1 To 0 Step -1
-                    FinalFinNodes.Add(New Node3D With {.X = NodesFIN(i).X + BfSIN * Math.Cos(ALPHAHVRAD) * Math.Sin(ANGLE_PILE_VRAD), .Y = NodesFIN(i).Y - BfSIN * Math.Cos(ALPHAHVRAD) * Math.Cos(ANGLE_PILE_VRAD)})
+                    FinalFinNodes.Add(New SlabReinforcement.SlabPoint With {.X = NodesFIN(i).X + BfSIN * Math.Cos(ALPHAHVRAD) * Math.Sin(ANGLE_PILE_VRAD), .Y = NodesFIN(i).Y - BfSIN * Math.Cos(ALPHAHVRAD) * Math.Cos(ANGLE_PILE_VRAD)})
                 Next
             End If
             'shift by PileX, PileZ
-            For Each nd As Node3D In FinalFinNodes
+            For Each nd As SlabReinforcement.SlabPoint In FinalFinNodes
                 nd.X += PileX
                 nd.Y += PileZ
             Next
@@ -653,23 +653,23 @@ Module MOD_PileFins
         ''' </summary>
         Function GenerateDrawNodePositionsNHfullFlange(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
-            Dim NodesFIN As New List(Of Node3D)
+            Dim NodesFIN As New List(Of SlabReinforcement.SlabPoint)
             Select Case PROFILE_TYPE
                 Case PROF_RECT
                     'the region is doubled in X to form the central Web profile
-                    NodesFIN.Add(New Node3D With {.X = -Bf / 2 * MyI.ConvDX, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = Bf / 2 * MyI.ConvDX, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = Bf / 2 * MyI.ConvDX, .Y = L * MyI.ConvDX})
-                    NodesFIN.Add(New Node3D With {.X = -Bf / 2 * MyI.ConvDX, .Y = L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = -Bf / 2 * MyI.ConvDX, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = Bf / 2 * MyI.ConvDX, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = Bf / 2 * MyI.ConvDX, .Y = L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = -Bf / 2 * MyI.ConvDX, .Y = L * MyI.ConvDX})
                 Case PROF_USER
-                    For Each pti As Node3D In PT
-                        NodesFIN.Add(New Node3D With {.X = pti.Z * MyI.ConvDX, .Y = pti.X * MyI.ConvDX})
+                    For Each pti As SlabReinforcement.SlabPoint In PT
+                        NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = pti.Z * MyI.ConvDX, .Y = pti.X * MyI.ConvDX})
                     Next
             End Select
             'divide as per BasePile
             'ONLY for "PROF_RECT" and for NH pile
             Dim LBase As New List(Of Double)
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.Y += LSTART
                 LBase.Add(nd.Y)
             Next
@@ -688,7 +688,7 @@ Module MOD_PileFins
                         Dim xjp1 = PileNodes(i2).X
                         'verify if found section to split is between the next profile Y and not beyond it [ID+1]
                         If Math.Round(LBase(ID), 4) <> Math.Round(xjp1, 4) Then
-                            Dim ph As New Node3D
+                            Dim ph As New SlabReinforcement.SlabPoint
                             ph.Y = L
                             'interpolate value of X along LBase(ID,ID+1)
 
@@ -700,7 +700,7 @@ Module MOD_PileFins
                 End If
             Next
             'change sign to the Y of the PT nodefin in order to be drawn according to a direct system with Down=pozitive 
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.Y *= -1
             Next
             'Mirror the NodesFIN for the else part of the user defined if
@@ -727,14 +727,14 @@ Module MOD_PileFins
         ''' </summary>
         Function GenerateDrawNodePositionsHelicalFull(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ANGLE_PILE_VRAD As Double, ByRef PILEZ As Double, ByRef PILEX As Double, ByRef LSTART As Double, ByRef DMAIN As Double, ByVal FIN_ROTATION_RAD As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
-            Dim NodesFIN As List(Of Node3D)
+            Dim NodesFIN As List(Of SlabReinforcement.SlabPoint)
             NodesFIN = GenerateDrawNodePositionsHelical(LEXT, Dext, MyI, LSTART, DMAIN)
             If NodesFIN Is Nothing Then Return NodesFIN
             'Finally use the shifting and rotation point, if any
             If (FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD) <> 0 Then
                 'rotation 
                 If FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD <> 0 Then
-                    For Each nd As Node3D In NodesFIN
+                    For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                         nd.X *= Math.Cos(FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD)
                     Next
                 End If
@@ -747,7 +747,7 @@ Module MOD_PileFins
                 Mod_Math.Rotate_CoordinatesMult(NodesFIN, sx, sy, ANGLE_ROT)
             End If
             'shift by PileX, PileZ
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.X += PILEX
                 nd.Y += PILEZ
             Next
@@ -759,32 +759,32 @@ Module MOD_PileFins
         ''' so no later flip is needed.
         ''' </summary>
         Function GenerateDrawNodePositionsHelical(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, ByRef Dmain As Double) As List(Of SlabReinforcement.SlabPoint)
-            Dim NodesFIN As New List(Of Node3D)
+            Dim NodesFIN As New List(Of SlabReinforcement.SlabPoint)
 
             Select Case PROFILE_TYPE
                 Case PROF_RECT
-                    NodesFIN.Add(New Node3D With {.X = 0, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = D * MyI.ConvDX, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = D * MyI.ConvDX, .Y = -L * MyI.ConvDX})
-                    NodesFIN.Add(New Node3D With {.X = 0, .Y = -L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = D * MyI.ConvDX, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = D * MyI.ConvDX, .Y = -L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = -L * MyI.ConvDX})
                 Case PROF_USER
                     If PT.Count <= 1 Then Return Nothing
-                    If PT(0).Z > 0 Then NodesFIN.Add(New Node3D With {.X = 0, .Y = -PT(0).X * MyI.ConvDX})
-                    For Each pti As Node3D In PT
-                        NodesFIN.Add(New Node3D With {.X = pti.Z * MyI.ConvDX, .Y = -pti.X * MyI.ConvDX})
+                    If PT(0).Z > 0 Then NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = -PT(0).X * MyI.ConvDX})
+                    For Each pti As SlabReinforcement.SlabPoint In PT
+                        NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = pti.Z * MyI.ConvDX, .Y = -pti.X * MyI.ConvDX})
                     Next
                     Dim ENDpt As Integer = PT.Count - 1
-                    If PT(ENDpt).Z > 0 Then NodesFIN.Add(New Node3D With {.X = PT(ENDpt).Z * MyI.ConvDX, .Y = -PT(ENDpt).X * MyI.ConvDX})
+                    If PT(ENDpt).Z > 0 Then NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = PT(ENDpt).Z * MyI.ConvDX, .Y = -PT(ENDpt).X * MyI.ConvDX})
             End Select
             'shift by LSTART
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.Y += -LSTART
             Next
             ' Only this path adds half the main diameter to X. The paths below return the outline
             ' without that offset.
             If LEXT <= 0 Or Dext = 0 Then
                 Dim Dmainpc As Double = Dmain * 0.5 * MyI.ConvDX
-                For Each nd As Node3D In NodesFIN
+                For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                     nd.X += Dmainpc
                 Next
                 Return NodesFIN
@@ -801,7 +801,7 @@ Module MOD_PileFins
             For iH As Integer = 1 To NodesFIN.Count - 1
                 If LEXT <= Math.Abs(NodesFIN(iH).Y) Then
                     Dim DMAGAIN As Double = Mod_Math.Find_VALinBetweenX(LEXT, Math.Abs(NodesFIN(iH - 1).Y), NodesFIN(iH - 1).X, Math.Abs(NodesFIN(iH).Y), NodesFIN(iH).X)
-                    Dim ptADD As New Node3D With {.X = DMAGAIN, .Y = -LEXT}
+                    Dim ptADD As New SlabReinforcement.SlabPoint With {.X = DMAGAIN, .Y = -LEXT}
                     NodesFIN.Insert(iH, ptADD)
                     Exit For
                 End If
@@ -868,7 +868,7 @@ Module MOD_PileFins
             D *= convDX
             L *= convDX
             'Bf is already in DX units
-            For Each nd As Node3D In PT
+            For Each nd As SlabReinforcement.SlabPoint In PT
                 nd.X *= convDX
                 nd.Y *= convDX
                 nd.Z *= convDX
@@ -877,7 +877,7 @@ Module MOD_PileFins
                 t = Math.Round(t, iRDX)
                 D = Math.Round(D, iRDX)
                 L = Math.Round(L, iRDX)
-                For Each nd As Node3D In PT
+                For Each nd As SlabReinforcement.SlabPoint In PT
                     nd.X = Math.Round(nd.X, iRDX)
                     nd.Y = Math.Round(nd.Y, iRDX)
                     nd.Z = Math.Round(nd.Z, iRDX)
@@ -896,7 +896,7 @@ Module MOD_PileFins
             res(0, cnt) = "Point"
             res(1, cnt) = "Fin size (" & MyI.UnitD & ")"
             res(2, cnt) = "Depth from start (" & MyI.UnitD & ")"
-            For Each pti As Node3D In PT
+            For Each pti As SlabReinforcement.SlabPoint In PT
                 cnt += 1
                 res(0, cnt) = cnt
                 res(1, cnt) = Math.Round(pti.X, MyI.RoundDX)

@@ -39,15 +39,15 @@ Module MOD_PileResultsTracker
         Public uWave As New GraphRenderers.GraphSeries("Wave load")
 
         Public Sub New()
-            M = New TrackGraph("Moment")
-            V = New TrackGraph("Shear")
-            P = New TrackGraph("Axial load")
-            DX = New TrackGraph("Lateral displacement")
-            SH = New TrackGraph("Lateral soil reaction")
-            u = New TrackGraph("Water pressure")
-            tF = New TrackGraph("Shear resistance")
-            DY = New TrackGraph("Settlement")
-            tF_shaft = New TrackGraph("Side shear")
+            M = New GraphRenderers.GraphSeries("Moment")
+            V = New GraphRenderers.GraphSeries("Shear")
+            P = New GraphRenderers.GraphSeries("Axial load")
+            DX = New GraphRenderers.GraphSeries("Lateral displacement")
+            SH = New GraphRenderers.GraphSeries("Lateral soil reaction")
+            u = New GraphRenderers.GraphSeries("Water pressure")
+            tF = New GraphRenderers.GraphSeries("Shear resistance")
+            DY = New GraphRenderers.GraphSeries("Settlement")
+            tF_shaft = New GraphRenderers.GraphSeries("Side shear")
         End Sub
 
         ''' <summary>
@@ -55,7 +55,7 @@ Module MOD_PileResultsTracker
         ''' many entries as Z for this stage.
         ''' </summary>
         Public Sub SetFromHreaction(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If SH Is Nothing Then SH = New TrackGraph("Lateral soil reaction")
+            If SH Is Nothing Then SH = New GraphRenderers.GraphSeries("Lateral soil reaction")
             If SH.MyDetect Is Nothing Then SH.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV(UB) As Double
@@ -70,7 +70,7 @@ Module MOD_PileResultsTracker
         ''' at the same stress points.
         ''' </summary>
         Public Sub SetFromMoment(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If M Is Nothing Then M = New TrackGraph("Moment")
+            If M Is Nothing Then M = New GraphRenderers.GraphSeries("Moment")
             If M.MyDetect Is Nothing Then M.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double
@@ -87,7 +87,7 @@ Module MOD_PileResultsTracker
         ''' just as for the moment.
         ''' </summary>
         Public Sub SetFromShear(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If V Is Nothing Then V = New TrackGraph("Shear")
+            If V Is Nothing Then V = New GraphRenderers.GraphSeries("Shear")
             If V.MyDetect Is Nothing Then V.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double
@@ -100,7 +100,7 @@ Module MOD_PileResultsTracker
         End Sub
 
         Public Sub SetFromDX(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If DX Is Nothing Then DX = New TrackGraph("Shear")
+            If DX Is Nothing Then DX = New GraphRenderers.GraphSeries("Shear")
             If DX.MyDetect Is Nothing Then DX.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV(UB) As Double
@@ -116,7 +116,7 @@ Module MOD_PileResultsTracker
         ''' and both use the same depth axis.
         ''' </summary>
         Public Sub SetFromGEOALL(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef IsTension As Boolean)
-            If GEOALL Is Nothing Then GEOALL = New TrackGraph("Allowable geotechnical capacity")
+            If GEOALL Is Nothing Then GEOALL = New GraphRenderers.GraphSeries("Allowable geotechnical capacity")
             If GEOALL.MyDetect Is Nothing Then GEOALL.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.Zdepth.GetUpperBound(0)
             Dim tempPOINT(N), tempDepth(N) As Double
@@ -139,7 +139,7 @@ Module MOD_PileResultsTracker
         ''' compression capacity.
         ''' </summary>
         Public Sub SetFromGEOULT(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef IsTension As Boolean)
-            If GEOULT Is Nothing Then GEOALL = New TrackGraph("Ultimate geotechnical capacity")
+            If GEOULT Is Nothing Then GEOALL = New GraphRenderers.GraphSeries("Ultimate geotechnical capacity")
             If GEOULT.MyDetect Is Nothing Then GEOALL.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.Zdepth.GetUpperBound(0)
             Dim tempPOINT(N), tempDepth(N) As Double
@@ -162,7 +162,7 @@ Module MOD_PileResultsTracker
         ''' curves.
         ''' </summary>
         Public Sub SetFromTorque(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphDrawing2.GraphSettings)
-            If Torque Is Nothing Then Torque = New TrackGraph("Installation torque")
+            If Torque Is Nothing Then Torque = New GraphRenderers.GraphSeries("Installation torque")
             If Torque.MyDetect Is Nothing Then Torque.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.Ztorque.GetUpperBound(0)
             Dim tempP(N), tempZ(N) As Double
@@ -179,7 +179,7 @@ Module MOD_PileResultsTracker
         ''' goes in at -0.02.
         ''' </summary>
         Public Sub SetFromDY(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphDrawing2.GraphSettings)
-            If DY Is Nothing Then Torque = New TrackGraph("Settlement")
+            If DY Is Nothing Then Torque = New GraphRenderers.GraphSeries("Settlement")
             If DY.MyDetect Is Nothing Then DY.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.PYresponse(MyN).P.GetUpperBound(0)
             Dim tempP(N), tempZ(N) As Double
@@ -195,7 +195,7 @@ Module MOD_PileResultsTracker
         ''' form of the rotated graph gets identical values at each point.
         ''' </summary>
         Public Sub SetFromSideShear(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If tF_shaft Is Nothing Then tF_shaft = New TrackGraph("Side shear")
+            If tF_shaft Is Nothing Then tF_shaft = New GraphRenderers.GraphSeries("Side shear")
             If tF_shaft.MyDetect Is Nothing Then tF_shaft.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double
@@ -208,7 +208,7 @@ Module MOD_PileResultsTracker
         End Sub
 
         Public Sub SetFromUwave(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If SH Is Nothing Then SH = New TrackGraph("Wave load")
+            If SH Is Nothing Then SH = New GraphRenderers.GraphSeries("Wave load")
             If SH.MyDetect Is Nothing Then SH.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double
@@ -219,7 +219,7 @@ Module MOD_PileResultsTracker
         End Sub
 
         Public Sub SetFromUFlow(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If SH Is Nothing Then SH = New TrackGraph("Flow load")
+            If SH Is Nothing Then SH = New GraphRenderers.GraphSeries("Flow load")
             If SH.MyDetect Is Nothing Then SH.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double

@@ -94,7 +94,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     'new 3/21/2003
                     STRP.N60_NotDepthCorrected(i) = -1 '3.17.2003 !!! 
-                    STRP.MyXML(i) = New MOD_XmlResults.MyXML_Result
+                    STRP.MyXML(i) = New FormulaFormatting.FractionBuilder
 
                     'DET_WATER_AND_EFF_VERTICAL STRESS
                     'w density of water
@@ -270,7 +270,7 @@ Partial Module MOD_PileSettlementAnalysis
                                     ' during the lookup keeps the default.
                                     Dim concreteFc As Double = Concrete(0).Fc
                                     Try
-                                        Dim tempConcSection As MOD_ConcreteSections.ConcreteSection = NonHelicalSections(STRP.NHsectionID(i)).GetConcreteSection()
+                                        Dim tempConcSection As SectionModule.ConcreteSection = NonHelicalSections(STRP.NHsectionID(i)).GetConcreteSection()
                                         If tempConcSection IsNot Nothing Then
                                             concreteFc = Concrete(tempConcSection.ConcMatIndex).Fc
                                         Else
@@ -404,7 +404,7 @@ Partial Module MOD_PileSettlementAnalysis
             If ishelical = False Then
                 ReDim EnclosedB(NonHelicalSections.Count - 1)
                 For i = 0 To NonHelicalSections.Count - 1
-                    Dim CSection As MOD_ConcreteSections.ConcreteSection
+                    Dim CSection As SectionModule.ConcreteSection
                     CSection = NonHelicalSections(i).GetConcreteSection()
                     If CSection IsNot Nothing Then
                         EnclosedB(i) = CSection.HasExternalCasing()

@@ -324,7 +324,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Select Case HA.LimitShaftResistanceMode
                 Case 1 'Micropiles
-                    Dim GenInfo As MODprojectInfo.ProjectInformation
+                    Dim GenInfo As ProjectInfoHelper.ProjectInfo2
                     GenInfo = GeneralInfo()
                     QLimitAdjust = MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS.FHWA_1999_qsMaxSands(GenInfo)
                     For a2 = 0 To STRP.tf_shaft.GetUpperBound(0)

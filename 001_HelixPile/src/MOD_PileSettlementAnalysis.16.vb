@@ -624,7 +624,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Function Return_CylinderGEO(ByRef H As Helical_Anchor, ByRef DS As DesignSection, ByRef SP As StressPoint, ByRef HP As Helical_Pile) As Double
             Dim ShaftDIAMETER As Double = H.DP
-            Dim MyI As ProjectInformation = DS.ProjectInfo
+            Dim MyI As ProjectInfoHelper.ProjectInfo2 = DS.ProjectInfo
 
             Dim [iS] As Integer = HP.MyPlates.GetUpperBound(0)
 

@@ -73,7 +73,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' Gives one calculation log per stage, indexed 0 to N.
             ReDim MyXL(N)
             For I = 0 To N
-                MyXL(I) = New MyXML_Result
+                MyXL(I) = New FormulaFormatting.FractionBuilder
             Next
             ' Stays -1 for non-helical piles. Plate positions must be generated before the results
             ' are resized, so the plate upper bound is known.
@@ -155,7 +155,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
             CalculateCorrosionThickness(0, HP(SP.Index), HA, SP, RES)
-            Dim MyXL As New MyXML_Result
+            Dim MyXL As New FormulaFormatting.FractionBuilder
             CalculateCapacities_Helical(P3, DS, SP, HA, 0, HP, MyB, MySoils, MyXL, RES, OptionLimitSVEtoTopOfPile, True)
 
         End Sub
@@ -173,7 +173,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim TB As Tieback
             Dim JN As Integer = DS.Return_UserCodeIndex
-            Dim tSoilCase As New General_SoilCode
+            Dim tSoilCase As New SoilCodeDefaults.SoilCodeSet
             tSoilCase.ResetCases(0)
             ' The geotechnical factors start at 1 and are replaced by the stage values below.
             Dim BFS As Double = 1.0, SFS As Double = 1.0, PHI_NON_REDUNANT As Double = 1.0

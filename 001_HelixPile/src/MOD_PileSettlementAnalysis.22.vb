@@ -425,7 +425,7 @@ Partial Module MOD_PileSettlementAnalysis
                            ByRef RES As HelicalPileResults,
                            ByVal OptIncludeExternalRC As Boolean)
 
-            Dim TempCode As New General_SoilCode
+            Dim TempCode As New SoilCodeDefaults.SoilCodeSet
             Call Reset_SoilCode(TempCode)
             Dim ISuplift As Boolean
             Dim NumCode As Integer = DS.Return_UserCodeIndex

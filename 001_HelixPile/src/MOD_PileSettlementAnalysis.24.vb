@@ -420,7 +420,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Shared Function Kaxial_NH(ByRef NH As Object, ByRef tempL As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LoadType As Integer, Optional ByVal nonprismatic As Boolean = False, Optional ByVal rescalefactor As Single = 1) As Double
             '*----------------------------------------------------*
-            Dim currSection As MOD_ConcreteSections.ConcreteSection = New MOD_ConcreteSections.ConcreteSection
+            Dim currSection As SectionModule.ConcreteSection = New SectionModule.ConcreteSection
             'For nonprismatic piles, we should take into consideration the section transition area, in contrast with the point
             If nonprismatic = True Then
                 ' NH is late-bound, so getConcreteSection is resolved at run time and must exist
@@ -450,7 +450,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Shared Function Get_EA(ByRef NH As Object, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LoadType As Integer, Optional ByVal nonprismatic As Boolean = False, Optional ByVal rescalefactor As Single = 1, Optional ByVal SEC As SectionModule.ConcreteSection = Nothing) As Double
             '*----------------------------------------------------*
-            Dim currSection As MOD_ConcreteSections.ConcreteSection = New MOD_ConcreteSections.ConcreteSection
+            Dim currSection As SectionModule.ConcreteSection = New SectionModule.ConcreteSection
             'For nonprismatic piles, we should take into consideration the section transition area, in contrast with the point
             If nonprismatic = True Then
                 currSection = NH.getConcreteSection(True, rescalefactor)

@@ -73,8 +73,8 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub CalculateStructuralCapacityWithCodes(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As DesignSection, ByRef H() As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyAxlLoads As LoadGroup, ByRef RES As HelicalPileResults, ByRef HA As Helical_Analysis_Settings)
 
             Dim MyBeamLoad As BeamLoad
-            Dim beamCheck As Beam_Check
-            Dim STIF As SteelBeam
+            Dim beamCheck As SteelBeamXml.BeamCheckData
+            Dim STIF As SteelBeamXml.SteelBeamSection
             Dim LoadFactor As Double
             Dim modNo As Integer
 
@@ -118,7 +118,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             PassBeamCheckOptions(beamCheck, MyN, DS, RES)
-            Dim MyXLhlp As New MyXML_Result
+            Dim MyXLhlp As New FormulaFormatting.FractionBuilder
             Dim BC As New SteelBeamCalculator
             BC.Analyze_SteelBeamComb(STIF, MyBeamLoad, beamCheck, Nothing, SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo.UnitSystem, Nothing, False, MyXL, DS.ProjectInfo) 'don't need to calculate Pa for service state since resistance can not be greater than factored ultimate resistance, stresses will be smaller anyway
 
@@ -164,7 +164,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub CalculateStructuralCapacityWithCodesStressPoints(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As DesignSection, ByRef H() As Helical_Anchor, ByRef STRP As StressPoint, ByRef HA As Helical_Analysis_Settings, ByRef RES As HelicalPileResults, ByRef MyAxLoads As LoadGroup, ByVal OptRecalcNHenvelopes As Boolean, ByVal OptPassCriticalToRES As Boolean)
 
             Dim i As Integer
-            Dim xtra() As MyXML_Result
+            Dim xtra() As FormulaFormatting.FractionBuilder
             Dim UB As Integer
 
             UB = STRP.PYpileRES.GetUpperBound(0)
@@ -194,7 +194,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' point.
                     For i = 0 To UB
                         'the time xtra variables is redetermined within the following subroutine in case of nonhelical pile
-                        xtra(i) = New MyXML_Result
+                        xtra(i) = New FormulaFormatting.FractionBuilder
                     Next
                     CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(MyN, SP, DS, H, xtra, STRP, HA.UseMobAxialForSTRcheckAxial, RES, MyAxLoads, HA)
 
@@ -207,7 +207,7 @@ Partial Module MOD_PileSettlementAnalysis
                             sign = 1
                         End If
                         RES.MyXML(MyN).Add_SimpleText("Axial capacity along all stress poins with calculated according to building code: " & PileSTRCodes(HA.PileSTRcode).Decribe)
-                        AxialCapacityWithPileSTRcode_NH(SP, MyN, sign, PileSTRCodes(HA.PileSTRcode), DS.ProjectInfo, New MyXML_Result, False, RES, HA)
+                        AxialCapacityWithPileSTRcode_NH(SP, MyN, sign, PileSTRCodes(HA.PileSTRcode), DS.ProjectInfo, New FormulaFormatting.FractionBuilder, False, RES, HA)
                     End If
 
                     If HA.UseMobAxialForSTRcheckAxial Then
@@ -233,7 +233,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Next
                     End If
                     For i = 0 To UB
-                        xtra(i) = New MyXML_Result
+                        xtra(i) = New FormulaFormatting.FractionBuilder
                         'since pile is helical then the stagewise axial capacities remain constant regarding the moment capacity reduction
                         'therefore we can determine critical point before any moment reduction is taken into account
                         CalculateStructuralCapacityWithCodesStressPoint(MyN, SP, DS, H, xtra(i), STRP, i, MyAxLoads, RES)

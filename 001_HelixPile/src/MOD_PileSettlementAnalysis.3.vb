@@ -32,7 +32,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' A stage that is not active only gets ResultsExist cleared. The tip soil, the FS
             ' values, their report lines and the mesh count are still worked out beforehand.
             Dim MyTB As Tieback
-            Dim SoilsToUseNeg As New General_SoilCode
+            Dim SoilsToUseNeg As New SoilCodeDefaults.SoilCodeSet
             Dim SC = SoilsToUseNeg
             Dim FS_Side, FS_Bearing As Double
             Dim PHI_DES As Double = 1.0
@@ -219,7 +219,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' pile length, column settlement runs on the stress points, and the capacities are
             ' taken from the geotechnical side only.
             Dim MyTB As Tieback
-            Dim SoilsToUseNeg As New General_SoilCode
+            Dim SoilsToUseNeg As New SoilCodeDefaults.SoilCodeSet
             Dim SC = SoilsToUseNeg
             Dim FS_Side, FS_Bearing As Double
             Dim PHI_DES As Double = 1.0

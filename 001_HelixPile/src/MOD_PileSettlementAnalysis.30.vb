@@ -20,7 +20,7 @@ Partial Module MOD_PileSettlementAnalysis
                                          , ByRef MPLwithoutConcrete() As Double)
             ' calculate the structural capacity at all the stress point. the structural loads are interpolated in the function 
             Dim BeamLoad As BeamLoad = Nothing
-            Dim BeamCheck As Beam_Check = Nothing
+            Dim BeamCheck As SteelBeamXml.BeamCheckData = Nothing
             Dim DistanceFromPileStart = StressPointDistanceFromStart(iSTRP, RES.StressPoints(MyN))
             Dim iLi As Integer
             ' Integer Nothing is 0, so if no segment contains the distance, the first segment and
@@ -66,7 +66,7 @@ Partial Module MOD_PileSettlementAnalysis
                 BeamLoad.P = AxialLoad
             End If
 
-            Dim BeamSteel As SteelBeam
+            Dim BeamSteel As SteelBeamXml.SteelBeamSection
             Dim CommentR As String
             ' Section type 3 is designed as steel and type 4 as timber, and any other type goes to
             ' the concrete checks.
@@ -92,7 +92,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
                 PassBeamCheckOptions(BeamCheck, MyN, DS, RES)
 
-                Dim MyRes As New MyXML_Result
+                Dim MyRes As New FormulaFormatting.FractionBuilder
                 ' The factored Mx is resolved onto the rotated section axes and replaces the Myy
                 ' set above. Example: 30 degrees and Mx 100 give Mx 86.6 and Myy 50.
                 If BeamSteel.Rotation <> 0 Then
@@ -243,7 +243,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' For a Double, comparing with Nothing tests for 0.
                 If BeamLoadYY(0).Vx = Nothing Then BeamLoadYY(0).Vx = 0.001
                 Dim rebarIsSymmetric As Boolean = False
-                Dim DetailedRebar As ConcreteDetailedSection
+                Dim DetailedRebar As SectionAnalysis.SectionState
                 ' Rebar counts as symmetric when there are no polygon beams and at most one rebar
                 ' set. In that case the YY direction is checked with GetChecks on the swapped load
                 ' instead of GetChecksYY.
@@ -273,7 +273,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' X fields of CO_YY.
                 STRP.PYpileRES(iSTRP).McapYY = Math.Abs(Math.Min(CO_YY(0).McapXbot, CO_YY(0).McapXtop))
                 STRP.PYpileRES(iSTRP).Pcap = Math.Abs(CO(0).Pcap)
-                Dim pileMy As New MyXML_Result
+                Dim pileMy As New FormulaFormatting.FractionBuilder
                 Dim ShearFlag As Boolean
 
                 ' Shear capacity is computed once from the XX load and reused for both axes and

@@ -6,10 +6,10 @@ Partial Module MOD_PileSettlementAnalysis
             Dim LF As Double = 1
             Dim CC() As MOD_Concrete.Concrete_Check
             Dim CCYY() As MOD_Concrete.Concrete_Check
-            Dim BML2() As MOD_Loads.BeamLoad
-            Dim BMLYY() As MOD_Loads.BeamLoad
+            Dim BML2() As BeamLoadFunctions.BeamLoad
+            Dim BMLYY() As BeamLoadFunctions.BeamLoad
             Dim OptMomentaxis As Boolean
-            Dim Myxml2 As MOD_XmlResults.MyXML_Result
+            Dim Myxml2 As FormulaFormatting.FractionBuilder
             Dim ΜΗ_ΥΠΟΛΟΓΙΖΟΜΕΝΟΙ_ΠΕΔΙΛΟΙ As Boolean
 
             ' LF stays 1 unless the stage uses the wall safety factor. It scales the section
@@ -62,7 +62,7 @@ Partial Module MOD_PileSettlementAnalysis
             STRP.PYpileRES(iSTRP).McapYY = Math.Abs(Math.Min(CCYY(0).McapXbot, CCYY(0).McapXtop))
             STRP.PYpileRES(iSTRP).Pcap = Math.Abs(CC(0).Pcap)
 
-            Myxml2 = New MOD_XmlResults.MyXML_Result
+            Myxml2 = New FormulaFormatting.FractionBuilder
             'Πρεπει να είναι MPLwithCONC νομιζω για να βγαινουν τα TLoss.
             STRP.PYpileRES(iSTRP).VcapXX = CalcShearCapConcreteSection(csec, ConcreteCodes(DS.ConcCodeIndex), BML2(0), Myxml2, True, DS.ProjectInfo, False, MPLwithoutConcrete, MPLwithConc, False, ΜΗ_ΥΠΟΛΟΓΙΖΟΜΕΝΟΙ_ΠΕΔΙΛΟΙ)
             'Δεν έχει νόημα να χρησιμοποιείται ο ανωτέρω υπολογισμός γιατί αγνοείται ότι κάθε φορά η διατομή εχει φθορές!
@@ -517,11 +517,11 @@ Partial Module MOD_PileSettlementAnalysis
         Public Function AxialCapacityUltStructuralCodes(ByRef SP As MOD_Helical.Helical_Pile, ByRef NH As Object, ByRef LoadType As Integer, ByRef C As ConcreteCodeDefaults.ConcreteCode, ByRef S As SteelCodes.SteelCode, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef TD As MOD_TimberDesign.TimberDesignCode, ByRef OptUseFS As Boolean, ByRef FS As Double, Optional isnonprismatic As Boolean = False, Optional previoussectionid As Integer = 0, Optional percentage As Single = 0) As Double
 
             Dim Pst As Double
-            Dim ST As MOD_SteelBeams.SteelBeam
-            Dim CS As MOD_ConcreteSections.ConcreteSection
+            Dim ST As SteelBeamXml.SteelBeamSection
+            Dim CS As SectionModule.ConcreteSection
             Dim Atot As Double, Ac As Double, Fcd As Double, Fyd As Double
-            Dim BML As MOD_Loads.BeamLoad
-            Dim BMC As MOD_SteelBeams.Beam_Check
+            Dim BML As BeamLoadFunctions.BeamLoad
+            Dim BMC As SteelBeamXml.BeamCheckData
 
             ' NH is late-bound. SectionType 3 is steel, 4 is timber, and anything else goes
             ' through the concrete code path.
@@ -531,7 +531,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Concrete fill adds to steel capacity only for a concrete box section, and only
                 ' when LoadType is not negative.
                 If ST.Type = MOD_SteelBeams.SteelBeamType.CONCRETE_BOX_SECTION And LoadType >= 0 Then
-                    CS = New MOD_ConcreteSections.ConcreteSection(ConcreteTypes.CONCRETE_SECTION_RECTANGULAR)
+                    CS = New SectionModule.ConcreteSection(ConcreteTypes.CONCRETE_SECTION_RECTANGULAR)
                     CS = NH.getConcreteSection()
                     If CS.SteelSecHasConc Then
                         Dim Ad As Double = CS.SteelSection_ExternalConcreteArea()
@@ -563,7 +563,7 @@ Partial Module MOD_PileSettlementAnalysis
                 End If
             Else 'ALL other structural pile capacities based on "Concrete Codes"
                 'Now calculate the structural pile capacity using an STR LF bsaed on its section.
-                Dim CS2 As New MOD_ConcreteSections.ConcreteSection(ConcreteTypes.CONCRETE_SECTION_RECTANGULAR)
+                Dim CS2 As New SectionModule.ConcreteSection(ConcreteTypes.CONCRETE_SECTION_RECTANGULAR)
                 CS2 = NH.getConcreteSection()
                 Pst = AxialCapacityUltCSECWithPileSTRcode(SP, LoadType, C, S, MyI, CS2)
                 If OptUseFS = True Then Pst *= (1 / FS)

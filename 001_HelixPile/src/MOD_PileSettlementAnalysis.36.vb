@@ -133,7 +133,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' last segment below the head.
                 PY.Zf = DS.Supports(0).MyPile.Z - DS.Supports(0).MyPile.Li.Last.Lf
 
-                Dim P2 As New PileGroupFEM
+                Dim P2 As New PileSlabAnalysis.SlabPileModel
                 Dim ModDIR3 As String = GMSHdirectory
                 P2.DefineSinglePile(PY)
                 P2.defineSoilMediumSinglePile(DS.BoringAtX(PY.Xinit, iST, P3.Soils), DS.ProjectInfo, P3.Soils)
@@ -184,13 +184,13 @@ Partial Module MOD_PileSettlementAnalysis
             Dim Factor_Dyn_Over_Sta As Double = 0.67
             Dim LatCapMult As Double = 6
 
-            Dim PXLATres(MaxI) As PYred
-            Dim PY_YYRes(MaxI) As PYred
-            Dim PZaxialSX(MaxI) As PYred
+            Dim PXLATres(MaxI) As LoadAnalysis.LoadSeries
+            Dim PY_YYRes(MaxI) As LoadAnalysis.LoadSeries
+            Dim PZaxialSX(MaxI) As LoadAnalysis.LoadSeries
             CalculatePXPYlateralInteractionFactors(F, PY_YYRes, PZaxialSX, PXLATres, nStages, LatCapMult, FS_RES, FS_LAT_AXIAL, Factor_Dyn_Over_Sta, DS)
 
-            Dim PZAub(MaxI) As PYred
-            Dim PZaud(MaxI) As PYred
+            Dim PZAub(MaxI) As LoadAnalysis.LoadSeries
+            Dim PZaud(MaxI) As LoadAnalysis.LoadSeries
             CalculatePZaxialInteractiorFactors(F, PZAub, PZaud, nStages, DS, MySoils)
 
             Dim P0con As PYresponse
@@ -335,8 +335,8 @@ Partial Module MOD_PileSettlementAnalysis
             End Select
 
             For s = 0 To nStages
-                F.CapMeshResults.Add(New PileCapMeshResults)
-                F.CapMeshResultsDyn.Add(New List(Of PileCapMeshResults))
+                F.CapMeshResults.Add(New DeformationPlotHelpers.DeformationPlot)
+                F.CapMeshResultsDyn.Add(New List(Of DeformationPlotHelpers.DeformationPlot))
                 F.soilMeshResults.Add(New SoilmeshResults())
                 ' Inactive stages keep empty result entries and are not analyzed.
                 If F.IsActive(s) Then

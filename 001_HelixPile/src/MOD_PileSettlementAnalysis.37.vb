@@ -35,15 +35,15 @@ Partial Module MOD_PileSettlementAnalysis
             ' These arrays are sized to hold one entry per pile and indexed like F.Piles. The
             ' interaction factors must be filled before the per-pile Analyze calls, which read
             ' PX(i).Pred and the matching entries.
-            Dim PX(F.Piles.Count - 1) As PYred 'A x factor to apply to each pile Tributary width
-            Dim PY(F.Piles.Count - 1) As PYred 'A y factor to apply to each pile Tributary width
-            Dim PY_geoppl(F.Piles.Count - 1) As PYred 'A y factor to apply to each pile Tributary width for symmetric capacity curves (geoppl)
+            Dim PX(F.Piles.Count - 1) As LoadAnalysis.LoadSeries 'A x factor to apply to each pile Tributary width
+            Dim PY(F.Piles.Count - 1) As LoadAnalysis.LoadSeries 'A y factor to apply to each pile Tributary width
+            Dim PY_geoppl(F.Piles.Count - 1) As LoadAnalysis.LoadSeries 'A y factor to apply to each pile Tributary width for symmetric capacity curves (geoppl)
 
 
             Call Me.CalculatePXPYlateralInteractionFactors(F, PY, PY_geoppl, PX, nstages, DY2DX, PHIp, PHI_g, PHI_ULTg, DS)
 
-            Dim PZ_EXCLUSIONZONE(F.Piles.Count - 1) As PYred 'A axial z factor to apply to each pile Tributary Area
-            Dim PZ(F.Piles.Count - 1) As PYred 'A axial z factor to apply to each pile Tributary Area
+            Dim PZ_EXCLUSIONZONE(F.Piles.Count - 1) As LoadAnalysis.LoadSeries 'A axial z factor to apply to each pile Tributary Area
+            Dim PZ(F.Piles.Count - 1) As LoadAnalysis.LoadSeries 'A axial z factor to apply to each pile Tributary Area
 
             Call Me.CalculatePZaxialInteractiorFactors(F, PZ_EXCLUSIONZONE, PZ, nstages, DS, MySoils)
 
@@ -106,7 +106,7 @@ Partial Module MOD_PileSettlementAnalysis
             'cycle all P versus Y states
             Dim H2 As New List(Of Helical_Analysis_Settings)
             Dim TLG2 As New List(Of MOD_DesignSection.TrapLoadGroup)
-            Dim LG As New List(Of MOD_LoadGroup.LoadGroup)
+            Dim LG As New List(Of Loads.LoadGroup)
             Dim OP As New List(Of Helical_Pile)
 
             ' LG, TLG2, H2 and OP are filled in the same order as F.Piles. Later loops look them
@@ -147,7 +147,7 @@ Partial Module MOD_PileSettlementAnalysis
                 f2PRO.H.PerformSettlementAnalysis = True
 
                 'create load group to be placed on the pile == load group from Fp time series analysis
-                LG.Add(New MOD_LoadGroup.LoadGroup)
+                LG.Add(New Loads.LoadGroup)
                 LG(i).AddLoad(nstages)
                 LG(i).CalculateAllLoadsAllStages(DS)
 
@@ -258,15 +258,15 @@ Partial Module MOD_PileSettlementAnalysis
             Dim PHI_ULTg As Double = 0.67       'ULTIMATE strength reduction factor 
             Dim DY2DX As Double = 6.0           'terminates geoppl distr. at this factor*d 
 
-            Dim PX(F.Piles.Count - 1) As PYred 'A x factor to apply to each pile Tributary width
-            Dim PY(F.Piles.Count - 1) As PYred 'A y factor to apply to each pile Tributary width
-            Dim PY_geoppl(F.Piles.Count - 1) As PYred 'A y factor to apply to each pile Tributary width for symmetric capacity curves (geoppl)
+            Dim PX(F.Piles.Count - 1) As LoadAnalysis.LoadSeries 'A x factor to apply to each pile Tributary width
+            Dim PY(F.Piles.Count - 1) As LoadAnalysis.LoadSeries 'A y factor to apply to each pile Tributary width
+            Dim PY_geoppl(F.Piles.Count - 1) As LoadAnalysis.LoadSeries 'A y factor to apply to each pile Tributary width for symmetric capacity curves (geoppl)
 
             Call Me.CalculatePXPYlateralInteractionFactors(F, PY, PY_geoppl, PX, nstages, DY2DX, PHIp, PHI_g, PHI_ULTg, DS)
 
             'get AXIAL interaction results 
-            Dim PZ_EXCLUSIONZONE(F.Piles.Count - 1) As PYred 'A axial z factor to apply to each pile Tributary Area
-            Dim PZ(F.Piles.Count - 1) As PYred 'A axial z factor to apply to each pile Tributary Area
+            Dim PZ_EXCLUSIONZONE(F.Piles.Count - 1) As LoadAnalysis.LoadSeries 'A axial z factor to apply to each pile Tributary Area
+            Dim PZ(F.Piles.Count - 1) As LoadAnalysis.LoadSeries 'A axial z factor to apply to each pile Tributary Area
             Call Me.CalculatePZaxialInteractiorFactors(F, PZ_EXCLUSIONZONE, PZ, nstages, DS, MySoils)
 
 
@@ -328,7 +328,7 @@ Partial Module MOD_PileSettlementAnalysis
             'cycle all P versus Y states
             Dim H2 As New List(Of Helical_Analysis_Settings)
             Dim TLG2 As New List(Of MOD_DesignSection.TrapLoadGroup)
-            Dim LG As New List(Of MOD_LoadGroup.LoadGroup)
+            Dim LG As New List(Of Loads.LoadGroup)
             Dim OP As New List(Of Helical_Pile)
 
             For i As Integer = 0 To F.Piles.Count - 1
@@ -365,7 +365,7 @@ Partial Module MOD_PileSettlementAnalysis
                 f2PRO.H.PerformSettlementAnalysis = True
 
                 'create load group to be placed on the pile == load group from Fp time series analysis
-                LG.Add(New MOD_LoadGroup.LoadGroup)
+                LG.Add(New Loads.LoadGroup)
                 LG(i).AddLoad(nstages)
                 LG(i).CalculateAllLoadsAllStages(DS)
 
@@ -439,7 +439,7 @@ Partial Module MOD_PileSettlementAnalysis
             'all piles program place mark 1  - Lateral pile analysis - cycle all stages
 
             If stg = 0 Then F.CapMeshResults.Clear()
-            If stg = 0 Then F.CapMeshResults.Add(New PileCapMeshResults)
+            If stg = 0 Then F.CapMeshResults.Add(New DeformationPlotHelpers.DeformationPlot)
 
             ' An inactive stage still runs the per-pile analyses above, but it builds no group
             ' model.

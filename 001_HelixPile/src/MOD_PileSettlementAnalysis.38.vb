@@ -78,7 +78,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim Pile As New List(Of PyPile)
 
             Dim Eqx_temp, Eqy_temp, EQZ_temp As Double
-            Dim MyCode1 As General_SoilCode = New General_SoilCode
+            Dim MyCode1 As SoilCodeDefaults.SoilCodeSet = New SoilCodeDefaults.SoilCodeSet
             Reset_SoilCode(MyCode1)
 
             DS.Return_TempUserCode(iST, DS.Return_UserCodeIndex, MyCode1)

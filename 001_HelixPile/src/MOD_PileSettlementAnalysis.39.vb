@@ -19,7 +19,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim RSI As Double
             Dim Tlft As Double
             Dim PLFT As Double
-            Dim PCSs As New General_SoilCode
+            Dim PCSs As New SoilCodeDefaults.SoilCodeSet
             Reset_SoilCode(PCSs)
 
             'use temp SS codes
@@ -188,7 +188,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
             'Pile Group Analysis-----------------------------
-            Dim P As New PileGroupFEM
+            Dim P As New PileSlabAnalysis.SlabPileModel
             Dim PDistX As New List(Of Single)
             Dim PDistY As New List(Of Single)
             Dim i5 As Integer

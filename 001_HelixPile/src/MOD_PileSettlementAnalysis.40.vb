@@ -50,7 +50,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             Dim eqX As Double, eqY As Double, eqZ As Double  'user seismic codes
-            Dim EqCode As New MOD_SoilCodes.General_SoilCode
+            Dim EqCode As New SoilCodeDefaults.SoilCodeSet
             MOD_SoilCodes.Reset_SoilCode(EqCode)
             DS.Return_TempUserCode(iST, DS.Return_UserCodeIndex, EqCode)
             eqX = DS.Return_EQx(iST, EqCode)
@@ -73,7 +73,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim XL As Double = SP(i).MyPile.MyPile.X
                 Dim pIP As Point = SP(i).MyPile.MyPile.PileSurfaceIntersect(iST, DS)
                 XL = pIP.X
-                Dim MyBoring As MOD_BoringClass.Boring
+                Dim MyBoring As BoringHelpers.Boring
                 MyBoring = DS.BoringAtX(XL, iST, MySoils)
                 Dim anchorIndex As Integer
                 anchorIndex = SP(i).MyPile.MyPile.Index
@@ -280,7 +280,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' In loading mode 1 the area loads are recalculated for every stage before they are
             ' passed to the cap.
             If F.LoadingMode = 1 Then
-                For Each area As MOD_LoadGroup.LoadGroup In F.MyLoads
+                For Each area As Loads.LoadGroup In F.MyLoads
                     area.CalculateAllLoadsAllStages(DS)
                 Next
             End If

@@ -12,7 +12,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' sizes PRED, PRED_XX and PRED_YY to the pile count, because they are not resized
             ' here.
             For i = 0 To F.Piles.Count - 1
-                PRED(i) = New MOD_PYred.PYred
+                PRED(i) = New LoadAnalysis.LoadSeries
                 PRED(i).Pred = GenerateLateralInteractionListForPilesAllStages(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo)
 
             Next
@@ -22,15 +22,15 @@ Partial Module MOD_PileSettlementAnalysis
             Select Case F.LateralGroupMode
                 Case -1
                     For i = 0 To F.Piles.Count - 1
-                        PRED_XX(i) = New MOD_PYred.PYred
-                        PRED_YY(i) = New MOD_PYred.PYred
+                        PRED_XX(i) = New LoadAnalysis.LoadSeries
+                        PRED_YY(i) = New LoadAnalysis.LoadSeries
                         PRED_XX(i).Pred = ReturnListOfValues(nStages, 1.0)
                         PRED_YY(i).Pred = ReturnListOfValues(nStages, 1.0)
                     Next
                 Case 0
                     For i = 0 To F.Piles.Count - 1
-                        PRED_XX(i) = New MOD_PYred.PYred
-                        PRED_YY(i) = New MOD_PYred.PYred
+                        PRED_XX(i) = New LoadAnalysis.LoadSeries
+                        PRED_YY(i) = New LoadAnalysis.LoadSeries
                         PRED_XX(i).Pred = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo, 0)
                         PRED_YY(i).Pred = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo, Math.PI / 2)
                     Next
@@ -40,16 +40,16 @@ Partial Module MOD_PileSettlementAnalysis
                     AdjustPileCapXXYYinteractionForTrueAngle(F, PRED, PRED_XX, PRED_YY)
                 Case 2
                     For i = 0 To F.Piles.Count - 1
-                        PRED_XX(i) = New MOD_PYred.PYred
-                        PRED_YY(i) = New MOD_PYred.PYred
+                        PRED_XX(i) = New LoadAnalysis.LoadSeries
+                        PRED_YY(i) = New LoadAnalysis.LoadSeries
                         PRED_XX(i).Pred = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo, 0)
                         PRED_YY(i).Pred = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo, Math.PI / 2)
                     Next
 
                 Case 1
                     For i = 0 To F.Piles.Count - 1
-                        PRED_XX(i) = New MOD_PYred.PYred
-                        PRED_YY(i) = New MOD_PYred.PYred
+                        PRED_XX(i) = New LoadAnalysis.LoadSeries
+                        PRED_YY(i) = New LoadAnalysis.LoadSeries
                         PRED_XX(i).Pred = ReturnListOfValues(nStages, F.Piles(i).UserPY.PX)
                         PRED_YY(i).Pred = ReturnListOfValues(nStages, F.Piles(i).UserPY.PY)
                     Next
@@ -61,9 +61,9 @@ Partial Module MOD_PileSettlementAnalysis
             ReDim PredAxl(F.Piles.Count - 1)
             ReDim PredAxlBearing(F.Piles.Count - 1)
             For i = 0 To F.Piles.Count - 1
-                PredAxl(i) = New MOD_PYred.PYred
+                PredAxl(i) = New LoadAnalysis.LoadSeries
                 PredAxl(i).Pred = GenerateAxialInteractionListForFootingPilesAllStages(F, nStages, DS.ProjectInfo, i, DS, Soils)
-                PredAxlBearing(i) = New MOD_PYred.PYred
+                PredAxlBearing(i) = New LoadAnalysis.LoadSeries
                 PredAxlBearing(i).Pred = GenerateBearingInteractionListForFootingPilesAllStages(F, nStages, DS.ProjectInfo, i, DS, Soils)
                 ' Only mode 2 marks the factors as Y reductions. Other modes leave the flag as
                 ' created.
@@ -362,7 +362,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
 
             For i = 0 To F.Piles.Count - 1
-                Dim MyLoads As New MOD_LoadGroup.LoadGroup
+                Dim MyLoads As New Loads.LoadGroup
 
 
                 Dim helicalAnalSettinglist = PAC.SetPileGroupHelicalAssumptionsListForFTpile(F.Piles(i), F, DS, UseProfiles)

@@ -386,8 +386,8 @@ myerror:
             ' ByRef means the caller's variable is replaced by this new instance. Every Max and
             ' Min starts from that instance's initial field values. An empty list leaves those
             ' values as they are.
-            P = New PileCapCriticalResults
-            For Each R As PileCapMeshResults In RL
+            P = New DeformationPlotHelpers.AxialCapacityTotals
+            For Each R As DeformationPlotHelpers.DeformationPlot In RL
                 P.Dmax = Math.Max(P.Dmax, R.Dmax)
                 P.Dxmax = Math.Max(P.Dxmax, R.Dxmax)
                 P.Dxmin = Math.Min(P.Dxmin, R.Dxmin)
@@ -413,10 +413,10 @@ myerror:
 
         End Sub
         Public Shared Function GetPileCapCriticalSummary(ByRef FT As List(Of Footing)) As DeformationPlotHelpers.AxialCapacityTotals
-            Dim Pret As New PileCapCriticalResults
+            Dim Pret As New DeformationPlotHelpers.AxialCapacityTotals
             For Each ft1 In FT
                 ' The footings' cap summaries are folded into one set of extremes in the same way.
-                Dim R As PileCapCriticalResults = ft1.RES.CapSummaryResults
+                Dim R As DeformationPlotHelpers.AxialCapacityTotals = ft1.RES.CapSummaryResults
                 Pret.Dmax = Math.Max(Pret.Dmax, R.Dmax)
                 Pret.Dxmax = Math.Max(Pret.Dxmax, R.Dxmax)
                 Pret.Dxmin = Math.Min(Pret.Dxmin, R.Dxmin)

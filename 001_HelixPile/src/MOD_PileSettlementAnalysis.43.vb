@@ -15,7 +15,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim pileOffset As New List(Of Double)
             Dim pileXsect As Helical_Pile
 
-            Dim myCode As New General_SoilCode
+            Dim myCode As New SoilCodeDefaults.SoilCodeSet
             Reset_SoilCode(myCode)
             Dim k As Integer
 
@@ -137,7 +137,7 @@ Partial Module MOD_PileSettlementAnalysis
             ReDim F.FlowDirectionCalcRAD(DS.GetNumberOfStages)
             For i As Integer = 0 To DS.GetNumberOfStages
 
-                Dim waveResults As New WaveResult
+                Dim waveResults As New DeformationPlotHelpers.PileRecord
                 If F.IsActive(i) Then
                     Dim WaveAxialAngleRAD As Double = 0
                     'determine flow direction RAD
@@ -146,7 +146,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If DS.Stages(i).WaveSettings.DesignMethod > 0 Then
 
                         Dim ZeroWaveDepthsInWater As Boolean = False
-                        Dim MyCode As New General_SoilCode
+                        Dim MyCode As New SoilCodeDefaults.SoilCodeSet
                         DS.Return_TempUserCode(i, MyCode)
                         Dim GlobalUnitWeightFactor As Double = 1.0
                         Dim WaveActivelyBypassWallsReduction As Boolean = False
@@ -203,7 +203,7 @@ Partial Module MOD_PileSettlementAnalysis
             F.CapMeshResults.Clear()
             Dim P As FEpilegroup3D = DS.systematicFEMmodel.pilegroups(Indx)
             For i As Integer = 0 To DS.GetNumberOfStages
-                Dim c As New PileCapMeshResults
+                Dim c As New DeformationPlotHelpers.DeformationPlot
                 c.m11max = P.slab.PileCapResults.m11max
                 c.m11min = P.slab.PileCapResults.m11min
                 c.m22max = P.slab.PileCapResults.m22max

@@ -157,7 +157,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim iPLUG As Integer = 0
             Dim SCr As StressPoint = SetInnerPlugStressPoints(MyN, DS.Stages(MyN), STRP, HP, iPLUG)
             If SCr.Z Is Nothing Then Return -1
-            Dim myResults As New MyXML_Result
+            Dim myResults As New FormulaFormatting.FractionBuilder
             CalculateStressPointDesignShearNH(P3, MyN, MyB, nF, MySoils, tempUserCode, DS, UseSoilBonds, UseCustomLineMode, UseSlopeCodeB, tempECHO, SCr, myResults, HP, HA, HRES, OptionLimitSVEtoTopOfPile, True, True)
 
 

@@ -57,7 +57,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim t_MIN As Double
             Dim P0 As Double
             Dim iBoring As Integer
-            Dim MYRES() As MOD_XmlResults.MyXML_Result 'handling only
+            Dim MYRES() As FormulaFormatting.FractionBuilder 'handling only
             ' The sweep overwrites SP.Lfix, and it is not restored at the end. It holds the
             ' accepted depth, or the last depth tried if none passes.
             lfreeORG = SP.Lfree

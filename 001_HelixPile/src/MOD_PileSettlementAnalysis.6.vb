@@ -14,7 +14,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim nmax As Integer = RES.IsActive.GetUpperBound(0)
             ' This is a snapshot of the untrimmed sections. Every trim starts from this list
             ' rather than from SP.Li, which each trim clears and rebuilds.
-            Dim Litemp As New List(Of MOD_SettlementAnalysis.Lsection) 'save Li reference 'this allows us to recreate the pile configutarion at different depths
+            Dim Litemp As New List(Of Lsection) 'save Li reference 'this allows us to recreate the pile configutarion at different depths
             For i = 1 To SP.Li.Count
                 Litemp.Add(SP.Li(i - 1).clone)
             Next
@@ -32,7 +32,7 @@ Partial Module MOD_PileSettlementAnalysis
             RES.FdepthCOMP_ULT = Nothing
             RES.FdepthTEN = Nothing
             RES.Zdepth = Nothing
-            Dim MyXML(SP.IsActive.GetUpperBound(0)) As MOD_XmlResults.MyXML_Result
+            Dim MyXML(SP.IsActive.GetUpperBound(0)) As FormulaFormatting.FractionBuilder
             Dim c As Integer = -1
 
             Dim Pweights() As Double
@@ -359,9 +359,9 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The routine works on clones, so the shifts never alter originalLi, which the caller
             ' reuses for every depth.
-            Dim LiTEST As New List(Of MOD_SettlementAnalysis.Lsection)
+            Dim LiTEST As New List(Of Lsection)
             Dim LICurr As Double = 0.0
-            For Each l As MOD_SettlementAnalysis.Lsection In originalLi
+            For Each l As Lsection In originalLi
                 LiTEST.Add(l.clone)
                 LICurr += l.dL
             Next
@@ -373,7 +373,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' get an offset of -2 and become -2..2 and 2..8.
             Dim DLimadjust As Double = LTotal - LICurr 'ending point of pile - current bottom of pile
 
-            For Each l As MOD_SettlementAnalysis.Lsection In LiTEST
+            For Each l As Lsection In LiTEST
                 'adjust Li and Lf for DLimadjust
                 l.Lf += DLimadjust
                 l.Li += DLimadjust
@@ -454,13 +454,13 @@ Partial Module MOD_PileSettlementAnalysis
                 If MyN1 < 0 Then
                     'all stages
                     For stage As Integer = 0 To DS1.GetNumberOfStages()
-                        Dim stageCode As New MOD_SoilCodes.General_SoilCode
+                        Dim stageCode As New SoilCodeDefaults.SoilCodeSet
                         DS1.Return_TempUserCode(stage, stageCode)
                         trapComp = Math.Max(MyTrapLoads.ReturnTrapezoidalLoadAxial(stage, False, stageCode.S(0)), trapComp)
                         trapTen = Math.Min(MyTrapLoads.ReturnTrapezoidalLoadAxial(stage, True, stageCode.S(0)), trapTen)
                     Next
                 Else
-                    Dim stageCode As New MOD_SoilCodes.General_SoilCode
+                    Dim stageCode As New SoilCodeDefaults.SoilCodeSet
                     DS1.Return_TempUserCode(MyN1, stageCode)
                     trapComp = Math.Max(MyTrapLoads.ReturnTrapezoidalLoadAxial(MyN1, False, stageCode.S(0)), trapComp)
                     trapTen = Math.Min(MyTrapLoads.ReturnTrapezoidalLoadAxial(MyN1, True, stageCode.S(0)), trapTen)

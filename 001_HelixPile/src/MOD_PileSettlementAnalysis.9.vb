@@ -235,7 +235,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Function Return_DesignPileWeight(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef LOADTYPE As Integer,
                                                 ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef FS_SHAFT As Double,
                                                 ByRef HP As Helical_Pile) As Double
-            Dim tempUserCode As New MOD_SoilCodes.General_SoilCode
+            Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet
             ' The code is reset before the stage's user code is copied into it.
             tempUserCode.ResetCases(0)
             Dim myUserSoilCode As Integer = DS.Return_UserCodeIndex()

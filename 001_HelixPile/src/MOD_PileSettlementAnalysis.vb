@@ -117,7 +117,7 @@ Partial Module MOD_PileSettlementAnalysis
             For MyN = 0 To RES.IsActive.GetUpperBound(0)
                 ' A new code is built for each stage. It is reset and then filled with that
                 ' stage's temporary user code, whose first entry supplies the resistance factor.
-                Dim MYCODE As MOD_SoilCodes.General_SoilCode = New MOD_SoilCodes.General_SoilCode
+                Dim MYCODE As SoilCodeDefaults.SoilCodeSet = New SoilCodeDefaults.SoilCodeSet
                 Call MOD_SoilCodes.Reset_SoilCode(MYCODE)
                 Call DS.Return_TempUserCode(MyN, DS.Return_UserCodeIndex, MYCODE)
                 ' Both directions are resized before the active check, so inactive or skipped
@@ -230,7 +230,7 @@ Partial Module MOD_PileSettlementAnalysis
             For i = 0 To nStages
                 RES.IsActive(i) = SP.IsActive(i)
                 If DS.ModelType = 1 Then
-                    RES.soilMeshResults.Add(New MOD_PileCapResults.SoilmeshResults)
+                    RES.soilMeshResults.Add(New DeformationPlotHelpers.PileGraphicsData)
                 End If
             Next
         End Sub
@@ -281,7 +281,7 @@ Partial Module MOD_PileSettlementAnalysis
             For i = 0 To nStages
                 RES.IsActive(i) = SP.IsActive(i)
                 If DS.ModelType = 1 Then
-                    RES.soilMeshResults.Add(New MOD_PileCapResults.SoilmeshResults)
+                    RES.soilMeshResults.Add(New DeformationPlotHelpers.PileGraphicsData)
                 End If
             Next
 
@@ -326,7 +326,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim MyN As Integer
             For MyN = 0 To RES.IsActive.GetUpperBound(0)
-                Dim MYCODE As MOD_SoilCodes.General_SoilCode = New MOD_SoilCodes.General_SoilCode
+                Dim MYCODE As SoilCodeDefaults.SoilCodeSet = New SoilCodeDefaults.SoilCodeSet
                 Call MOD_SoilCodes.Reset_SoilCode(MYCODE)
                 Call DS.Return_TempUserCode(MyN, DS.Return_UserCodeIndex, MYCODE)
                 RES.Redim_LateralStageResults(RES.LateralPY(MyN), HA(MyN))

@@ -126,9 +126,9 @@ Partial Module MOD_PileSettlementAnalysis
                         ' This flag suppresses only waves. Flood loads below are still calculated
                         ' for the same pile.
                         If DS.Stages(MyN).HelicalSettings.LateralAssume.IgnoreWaveLoads = False Then 'If this pile is not flagged as not loaded by waves...
-                            Dim myWres As New WaveResult()
+                            Dim myWres As New DeformationPlotHelpers.PileRecord()
                             Dim isCheckingThrust As Boolean = False
-                            Dim myUS As New General_SoilCode
+                            Dim myUS As New SoilCodeDefaults.SoilCodeSet
                             DS.Return_TempUserCode(MyN, myUS)
                             Dim MyCloadQ As Double = 1.0#
                             Dim FlowActive As Boolean = False
@@ -147,7 +147,7 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
                     'Calculate and pass FLOOD 
                     If DS.Stages(MyN).FloodSettings.CalculationMode > 0 Then
-                        Dim myUS As New General_SoilCode
+                        Dim myUS As New SoilCodeDefaults.SoilCodeSet
                         DS.Return_TempUserCode(MyN, myUS)
                         Dim MyCloadQ As Double = 1.0#
                         Dim FlowActive As Boolean = False
@@ -182,7 +182,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             If F.UseSideWalls Then
-                Dim TempUserCode As New General_SoilCode
+                Dim TempUserCode As New SoilCodeDefaults.SoilCodeSet
                 DS.Return_TempUserCode(MyN, TempUserCode)
                 Dim myCLQload As Double = 1.0#
                 Dim isFLOWcheckingThrust As Boolean = False
@@ -198,7 +198,7 @@ Partial Module MOD_PileSettlementAnalysis
             'Check for flow
             If DS.Stages(MyN).FloodSettings.CalculationMode > 0 Then
 
-                Dim TempUserCode As New General_SoilCode
+                Dim TempUserCode As New SoilCodeDefaults.SoilCodeSet
                 DS.Return_TempUserCode(MyN, TempUserCode)
                 Dim myCLQload As Double = 1.0#
                 Dim isFLOWcheckingThrust As Boolean = False

@@ -33,8 +33,8 @@ Partial Module MOD_PileSettlementAnalysis
                                                        ByRef STRP As StressPoint, ByRef iSTRP As Integer, ByRef MyAxLoads As LoadGroup,
                                                        ByRef RES As HelicalPileResults)
             Dim MYL As BeamLoad
-            Dim MYBC As Beam_Check
-            Dim MySteelSECT As SteelBeam
+            Dim MYBC As SteelBeamXml.BeamCheckData
+            Dim MySteelSECT As SteelBeamXml.SteelBeamSection
             Dim LFactor As Double
 
 
@@ -110,7 +110,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             If IsAlreadyDone Then
-                Dim myxmlres As New MyXML_Result
+                Dim myxmlres As New FormulaFormatting.FractionBuilder
                 Dim MsCalc As New SteelBeamCalculator
                 Dim CombName As String = Nothing
 
@@ -169,7 +169,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' MyXML1 needs an entry for every point in STRP.X. SetMPlsForNonHelicalSections must
             ' run first so the plastic moment arrays are filled.
             For PTSi As Integer = 0 To STRP.X.GetUpperBound(0) 'along the pile
-                MyXML1(PTSi) = New MyXML_Result
+                MyXML1(PTSi) = New FormulaFormatting.FractionBuilder
                 CalculateStructuralCapacityWithCodesStressPointNH(MyN, SP, DS, H, MyXML1(PTSi), STRP, PTSi, HA.UseMobAxialForSTRcheckAxial, RES, MyAxLoads, False, MPLwithConc, MPLwithoutConcrete)
             Next PTSi
 
@@ -213,7 +213,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If ConcrSec.HasSteelBeams Then
 
                         ConcrSec.SetReinforcementLayerAreas()
-                        Dim myxmlsec As New MyXML_Result
+                        Dim myxmlsec As New FormulaFormatting.FractionBuilder
                         Dim NOLFS As New BeamLoad
 
                         myCalc.CompositeSectionSetMplMpls(ConcrSec, ConcCode, myxmlsec, NOLFS, False, False, 0, False, DS.ProjectInfo, False,

@@ -339,7 +339,7 @@ Partial Module MOD_PyPile
 
             ' The steel member comes from the section, and de and ConcreteId give the encasing
             ' concrete diameter and material.
-            Dim d1 As SteelBeam = NonHelicalSections(id).getSteelSection
+            Dim d1 As SteelBeamXml.SteelBeamSection = NonHelicalSections(id).getSteelSection
             Dim de As Single = NonHelicalSections(id).D
             Dim Icon As Integer = NonHelicalSections(id).ConcreteId
             materials.Add(New steel01)

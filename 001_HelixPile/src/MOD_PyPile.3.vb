@@ -63,7 +63,7 @@ Partial Module MOD_PyPile
                 ' times and adds nothing.
                 For i = 1 To NonHelicalSections(id).PositionedBeams.count
 
-                    Dim SB As SteelBeam
+                    Dim SB As SteelBeamXml.SteelBeamSection
                     SB = NonHelicalSections(id).PositionedBeams(i - 1).BM
 
                     materials.Add(New steel01)
@@ -134,7 +134,7 @@ Partial Module MOD_PyPile
             If NonHelicalSections(id).hasSteelBeams Then
                 For i = 1 To NonHelicalSections(id).PositionedBeams.count
 
-                    Dim SB As SteelBeam
+                    Dim SB As SteelBeamXml.SteelBeamSection
                     SB = NonHelicalSections(id).PositionedBeams(i - 1).BM
 
                     materials.Add(New steel01)
@@ -204,7 +204,7 @@ Partial Module MOD_PyPile
             If NonHelicalSections(id).hasSteelBeams Then
                 For i = 1 To NonHelicalSections(id).PositionedBeams.count
 
-                    Dim SB As SteelBeam
+                    Dim SB As SteelBeamXml.SteelBeamSection
                     SB = NonHelicalSections(id).PositionedBeams(i - 1).BM
 
                     materials.Add(New steel01)
@@ -269,7 +269,7 @@ Partial Module MOD_PyPile
             If NonHelicalSections(id).hasSteelBeams Then
                 For i = 1 To NonHelicalSections(id).PositionedBeams.count
 
-                    Dim SB As SteelBeam
+                    Dim SB As SteelBeamXml.SteelBeamSection
                     SB = NonHelicalSections(id).PositionedBeams(i - 1).BM
 
                     materials.Add(New steel01)

@@ -681,11 +681,11 @@ Module MOD_PyPileGroup
 
         End Sub
         Public Sub AddSlabPostProcessingdyn(ByVal F As Footing, ByVal Perimeter As List(Of MeshNodeGMSH), ByVal iST As Integer, ByVal N As Integer)
-            F.CapMeshResultsDyn(iST) = New List(Of PileCapMeshResults)
+            F.CapMeshResultsDyn(iST) = New List(Of DeformationPlotHelpers.DeformationPlot)
 
             ' The loop runs from 0 to N inclusive, so N + 1 result sets are created.
             For j = 0 To N
-                F.CapMeshResultsDyn(iST).Add(New PileCapMeshResults)
+                F.CapMeshResultsDyn(iST).Add(New DeformationPlotHelpers.DeformationPlot)
                 F.CapMeshResultsDyn(iST).Last.SlabNodes.Clear()
                 For i = 0 To slab.slabnodes.Count - 1
                     F.CapMeshResultsDyn(iST).Last.SlabNodes.Add(New MeshNodeGMSH(i + 1, slab.slabnodes(i).x, slab.slabnodes(i).y, 0))

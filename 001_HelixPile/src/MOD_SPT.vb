@@ -737,7 +737,7 @@ Module MOD_SPT
             ' give 30 and 40, and an all-zero record gives 10.
             MaxSPTvalue = Int(MaxSPTvalue / 10) * 10 + 10
 
-            Dim MyGSS As GraphSetting
+            Dim MyGSS As GraphDrawing2.GraphSettings
 
             MyGSS.Xmax = MaxSPTvalue
             MyGSS.Xmin = 0
@@ -834,7 +834,7 @@ L0:
             MaxSPTvalue = Int(MaxSPTvalue / 10) * 10 + 10
 
 
-            Dim MyGSS As GraphSetting
+            Dim MyGSS As GraphDrawing2.GraphSettings
 
             MyGSS.Xmax = MaxSPTvalue
             MyGSS.Xmin = 0

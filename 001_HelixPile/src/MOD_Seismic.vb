@@ -33,7 +33,7 @@ Partial Module MOD_Seismic
                 Dim tempaY As Double = ST.EQ_ay
                 Dim tempaZ As Double = ST.EQ_az
 
-                Dim tempP As New Node3D
+                Dim tempP As New SlabReinforcement.SlabPoint
 
                 Dim ANGLE_NODE1 As Double = Mod_Math.FindAnglefromX(
                                             ST.EQ_ax, ST.EQ_ay, 0, 0)

@@ -129,7 +129,7 @@ Module MOD_StageClass
         Public UseWallFS As Boolean
         Public FS_STR_Wall As Double
         Public SlopeSurfaceIntermediate() As SurfaceLineModule.SurfaceLine
-        Public CustomSlopeSurface As List(Of SurfaceLineModule.SurfaceLine) = New List(Of ModBorings.SurfaceLine)
+        Public CustomSlopeSurface As List(Of SurfaceLineModule.SurfaceLine) = New List(Of SurfaceLineModule.SurfaceLine)
         Public OptionStoreIntermediateSlopes As Boolean 'option to store INTERMEDIATE slopes
         Public Stage_StartDate As Date
         Public Stage_EndDate As Date
@@ -311,7 +311,7 @@ Module MOD_StageClass
         Public FS_PILE_SHAFT As Double
         Public FS_PILE_BEARING As Double
         Public PileSTRcode As Integer
-        Public MyXML As FormulaFormatting.FractionBuilder = New MOD_XmlResults.MyXML_Result
+        Public MyXML As FormulaFormatting.FractionBuilder = New FormulaFormatting.FractionBuilder
         Public GeoTextileFS As MOD_Geogrids.GeotextileDesignFactors = New MOD_Geogrids.GeotextileDesignFactors 'holds the factors of safety for goetextile reinforcing in supported wall
 
         Public UPRESSL As New CustomPressureEnvelope

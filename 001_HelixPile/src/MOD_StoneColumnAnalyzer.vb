@@ -88,11 +88,11 @@ Module MOD_StoneColumnAnalyzer
             ' Replaces any earlier results for this stress point.
             STRP.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
             Dim iP As Integer = 1
-            Dim CC As New MOD_StoneColumn.StoneColumn
+            Dim CC As New StoneColumnCalculator.StoneColumn
             CC = Project3D.StoneColumnSections(STRP.NHsectionID(iP))
             STRP.PYpileSTR.Add(ColumnSettlementForStressPoint(MyN, STRP, CC, iP, alphaE, MyI, MaxStress, MySoils))
             For iP = 1 To STRP.Z.GetUpperBound(0)
-                Dim ccS As New MOD_StoneColumn.StoneColumn
+                Dim ccS As New StoneColumnCalculator.StoneColumn
                 ccS = Project3D.StoneColumnSections(STRP.NHsectionID(iP))
                 ccS.D = STRP.D_Shaft(iP)
                 STRP.PYpileSTR.Add(ColumnSettlementForStressPoint(MyN, STRP, ccS, iP, alphaE, MyI, MaxStress, MySoils))
@@ -104,11 +104,11 @@ Module MOD_StoneColumnAnalyzer
                                             ByRef MaxStress As Double, ByRef MySoils As List(Of MODsoils.Soil))
             STRP.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
             Dim iP As Integer = 1
-            Dim CC As New MOD_StoneColumn.StoneColumn
+            Dim CC As New StoneColumnCalculator.StoneColumn
             CC = Project3D.StoneColumnSections(STRP.NHsectionID(iP))
             STRP.PYpileSTR.Add(ColumnSettlementForStressPointRadialIncrease(MyN, STRP, CC, iP, alphaE, MyI, MaxStress, MySoils))
             For iP = 1 To STRP.Z.GetUpperBound(0)
-                Dim ccS As New MOD_StoneColumn.StoneColumn
+                Dim ccS As New StoneColumnCalculator.StoneColumn
                 ccS = Project3D.StoneColumnSections(STRP.NHsectionID(iP))
                 ccS.D = STRP.D_Shaft(iP)
                 STRP.PYpileSTR.Add(ColumnSettlementForStressPointRadialIncrease(MyN, STRP, ccS, iP, alphaE, MyI, MaxStress, MySoils))
@@ -511,7 +511,7 @@ Module MOD_StoneColumnAnalyzer
                 Case 0
                     ReturnStoneColumnJ = c.J
                 Case 1
-                    Dim _idx As Integer = MOD_Geogrids.Geotextile.ReturnIndexFromTag(c.GeosyntheticTag, P3.GeoTextiles)
+                    Dim _idx As Integer = ReinforcementLists.GeoTextile.ReturnIndexFromTag(c.GeosyntheticTag, P3.GeoTextiles)
                     If _idx < 0 Then
                         If c.J = 0 Then
                             ReturnStoneColumnJ = 1

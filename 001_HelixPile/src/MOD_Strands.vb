@@ -16,7 +16,7 @@ Module MOD_Strands
         ''' the conversion reads.
         ''' </summary>
         Public Sub SetDefaultStrands(ByRef S As List(Of SteelStrand), ByRef MyU As Integer)
-            Dim MyI As New ProjectInformation
+            Dim MyI As New ProjectInfoHelper.ProjectInfo2
             MyI.UnitSystem = MyU
             Call SetDefaultStrands(S, MyI)
         End Sub

@@ -711,7 +711,7 @@ Module MOD_TimberDesign
         Public Function Optimize(ByRef T1 As List(Of TimberSection), ByRef SEC As TimberSection, ByRef MyL As BeamLoad, ByRef BC As SteelBeamXml.BeamCheckData,
             ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef TC As TimberDesignCode, ByRef FS_LL As Double, ByRef MyDescribe As String, ByVal OptAsk As Boolean, ByVal IsCompMember As Boolean, ByVal IsTempMember As Boolean, ByRef Timber() As MaterialRoutines.Material) As Integer
             Dim lINT As Integer = T1.Count - 1
-            Dim BCC(lINT) As Beam_Check
+            Dim BCC(lINT) As SteelBeamXml.BeamCheckData
             Dim I As Integer
             Dim WeightFirst As Double
             WeightFirst = SEC.GetWeight(Timber, MyI)

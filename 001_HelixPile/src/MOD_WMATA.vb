@@ -278,7 +278,7 @@ Module MOD_WMATA
 
             ' Builds the default influence zone, then delegates.
             Dim YLIM1 As Double
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             A3 = SetInflunceZoneAsSlidingSurface(MyN, ST, MyW, DR_SIDE, DS, YLIM1, P3)
 
             Call CalculateStripSurcharge(S, MyN, DR_SIDE, ST, MyW, DS, tempUserCode, SoilCaseIndx, UseStandardFactorB, StandardFactor, LF, A3, P3)
@@ -324,7 +324,7 @@ Module MOD_WMATA
         'tested
         Public Shared Sub CalculateLineLoad(ByRef S As LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
 
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim YLIM1 As Double
             A3 = SetInflunceZoneAsSlidingSurface(MyN, ST, MyW, DR_SIDE, DS, YLIM1, P3)
             Call CalculateLineLoad(S, MyN, DR_SIDE, ST, MyW, DS, tempUserCode, SoilCaseIndx, UseStandardFactorB, StandardFactor, LF, A3, P3)
@@ -339,7 +339,7 @@ Module MOD_WMATA
             Dim XX As Double = MyW.x
 
             Dim DQy As Double
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             ' Qy_LineLoad runs on the copy A3, and the total is read back from A3.
             inS.Copy(inS, A3)
             inS.CopySlices(inS, A3)
@@ -361,7 +361,7 @@ Module MOD_WMATA
 
         Public Shared Sub CalculateFootingLoad(ByRef F As Footing, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DS As DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef y3Dmin As Double, ByRef y3Dmax As Double, ByRef P3 As Project3D_Deep)
 
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim YLIM1 As Double
             A3 = SetInflunceZoneAsSlidingSurface(MyN, ST, MyW, DR_SIDE, DS, YLIM1, P3)
             ' DQy is the footing load inside the slice, already multiplied by LF.
@@ -407,7 +407,7 @@ Module MOD_WMATA
         ''' </summary>
         Public Shared Function SetInflunceZoneAsSlidingSurface(ByRef MyN As Integer, ByRef ST As Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef DS As DesignSection, ByRef XlimSearch As Double, ByRef P3 As Project3D_Deep) As SlopeStability2.SlopeAnalysis
 
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim MaxH, xmax As Double
 
             FindMaxElevationWithinInfluenceLine(MyN, ST, MyW, DR_SIDE, DS.ProjectInfo, MaxH, xmax, P3)

@@ -488,10 +488,10 @@ Module MOD_WallResults
         ''' A fresh results object for every node and stage.
         ''' </summary>
         Sub Reset_Wall_XMLresults(ByRef nD As Integer, ByRef n As Integer)
-            RES.MyXML = New MOD_XmlResults.MyXML_Result(0 To nD, 0 To n) {}
+            RES.MyXML = New FormulaFormatting.FractionBuilder(0 To nD, 0 To n) {}
             For i As Integer = 0 To nD
                 For j As Integer = 0 To n
-                    RES.MyXML(i, j) = New MOD_XmlResults.MyXML_Result
+                    RES.MyXML(i, j) = New FormulaFormatting.FractionBuilder
                 Next
             Next
         End Sub

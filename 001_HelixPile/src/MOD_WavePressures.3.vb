@@ -370,7 +370,7 @@ Partial Module MOD_WavePressures
             If Side = 2 Then ang = 180
             ' PT_wall(0) is used as the left point and PT_wall(1) as the right point, so the list
             ' must hold at least two points.
-            Dim PT_wall As List(Of Node3D) = FT.ReturnMinMaxPTSatVector(ang)  ' perpendicular vector
+            Dim PT_wall As List(Of SlabReinforcement.SlabPoint) = FT.ReturnMinMaxPTSatVector(ang)  ' perpendicular vector
             ' surface levels
             Dim lsl As Double = Y_Surface(MyN, PT_wall(0).X, DS.Stages(MyN))
             Dim rsl As Double = Y_Surface(MyN, PT_wall(1).X, DS.Stages(MyN))

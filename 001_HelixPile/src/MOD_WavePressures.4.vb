@@ -31,8 +31,8 @@ Partial Module MOD_WavePressures
                 Dim ST As Stage = DS.Stages(MyN)
 
                 'Get general data
-                Dim Input As New List(Of Node3D)
-                Input.Add(New Node3D With {.X = P.X, .Y = P.Y, .Z = P.Z})
+                Dim Input As New List(Of SlabReinforcement.SlabPoint)
+                Input.Add(New SlabReinforcement.SlabPoint With {.X = P.X, .Y = P.Y, .Z = P.Z})
                 ' The right ground level is taken equal to the left one, both read at the pile's
                 ' X.
                 Dim ELGL As Double = Y_Surface(MyN, Input(0).X, DS.Stages(MyN))

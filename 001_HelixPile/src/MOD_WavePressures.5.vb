@@ -32,7 +32,7 @@ Partial Module MOD_WavePressures
             End If
             ' PTS(0) is treated as the toe and PTS(1) as the heel, so the list needs at least two
             ' points.
-            Dim PTS As List(Of Node3D) = FT.ReturnMinMaxPTSatVector(ANG)
+            Dim PTS As List(Of SlabReinforcement.SlabPoint) = FT.ReturnMinMaxPTSatVector(ANG)
             Dim YTOE As Double = Y_Surface(MyN, PTS(0).X, DS.Stages(MyN))
             Dim YHEEL As Double = Y_Surface(MyN, PTS(1).X, DS.Stages(MyN))
             ELBOT = YTOE

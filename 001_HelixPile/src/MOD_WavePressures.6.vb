@@ -337,7 +337,7 @@ Partial Module MOD_WavePressures
             Dim L1 As Double = 0.5
             If MyI.UnitSystem = 1 Then L1 = 1
 
-            Dim MyT As New List(Of Dpoint)
+            Dim MyT As New List(Of GraphDrawing2.DataPoint)
             Dim yFt As Double = Y_Surface(xFT, ST)
             Dim NST As Integer
             Dim i As Integer
@@ -350,9 +350,9 @@ Partial Module MOD_WavePressures
                 Next
                 ' The footing point goes last on the left and first on the right, so each loop
                 ' below ends its walk at the footing.
-                MyT.Add(New Dpoint With {.X = xFT, .Y = yFt})
+                MyT.Add(New GraphDrawing2.DataPoint With {.X = xFT, .Y = yFt})
             Else
-                MyT.Add(New Dpoint With {.X = xFT, .Y = yFt})
+                MyT.Add(New GraphDrawing2.DataPoint With {.X = xFT, .Y = yFt})
                 For i = 0 To ST.SurfaceL.GetUpperBound(0)
                     If ST.SurfaceL(i).X > xFT Then
                         MyT.Add(ST.SurfaceL(i))

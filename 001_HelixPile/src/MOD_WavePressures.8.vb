@@ -313,7 +313,7 @@ Partial Module MOD_WavePressures
                     'applied for top of a vertical wall below still water level
                     Dim MaxDepth_Cuomo As Double = 1.3 'meters
                     Dim MinDepth_Cuomo As Double = 0.5 'meters
-                    If DS.ProjectInfo.UnitSystem = MODprojectInfo.ProjectInformation.Enum_UnitSystem.units_USA Then
+                    If DS.ProjectInfo.UnitSystem = ProjectInfoHelper.ProjectInfo2.Enum_UnitSystem.units_USA Then
                         ' Converts the metre limits to feet. Example: 1.3 m becomes 4.265 ft. Tavg
                         ' limits are seconds and stay unconverted.
                         MaxDepth_Cuomo = MaxDepth_Cuomo * 3.280839895013123

@@ -350,7 +350,7 @@ Partial Module ModMain
         Public Sub ReadFromXML(ByRef x As Xml.XmlNodeList)
             ' PT is reset first, so a node without PT yields an empty list. Name keeps its old
             ' value if absent. The ID attribute and unknown nodes are ignored.
-            PT = New List(Of MODgraphs.Dpoint)
+            PT = New List(Of GraphDrawing2.DataPoint)
 
             For Each node As Xml.XmlNode In x
                 Select Case node.LocalName
@@ -365,7 +365,7 @@ Partial Module ModMain
         Public Function ReturnDictionaryJson() As Dictionary(Of String, Object)
             Dim D As New Dictionary(Of String, Object)
             Dim n As New List(Of Dictionary(Of String, Double))
-            For Each point As MODgraphs.Dpoint In PT
+            For Each point As GraphDrawing2.DataPoint In PT
                 Dim g As New Dictionary(Of String, Double)
                 ' The JSON keys swap the storage axes: elevation comes from Y and pressure from X.
                 ' Point order is preserved.
@@ -389,7 +389,7 @@ Partial Module ModMain
         If DS.SuProfileTags.Count = 0 Then Return Nothing
         If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Return Nothing
         For Each t In DS.SuProfileTags
-            Dim uprof = MOD_SuProfile.SuProfile.ReturnFromTag(t, L)
+            Dim uprof = ProfileStore.Profile.ReturnFromTag(t, L)
             If uprof Is Nothing Then Continue For
             ' A SoilIndex of 0 applies the profile to every soil layer.
             If uprof.SoilIndex <> 0 Then
@@ -412,7 +412,7 @@ Partial Module ModMain
         If SuTags.Count = 0 Then Exit Sub
         If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Exit Sub
         For Each t In SuTags
-            Dim uprof = MOD_SuProfile.SuProfile.ReturnFromTag(t, L)
+            Dim uprof = ProfileStore.Profile.ReturnFromTag(t, L)
             If uprof Is Nothing Then Continue For
             If uprof.SoilIndex <> 0 Then
                 If uprof.SoilIndex <> MySoilIndex Then
@@ -432,7 +432,7 @@ Partial Module ModMain
         If DS.SuProfileTags.Count = 0 Then Return InitVal
         If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Return InitVal
         For Each t In DS.SuProfileTags
-            Dim uprof = MOD_SuProfile.SuProfile.ReturnFromTag(t, L)
+            Dim uprof = ProfileStore.Profile.ReturnFromTag(t, L)
             If uprof Is Nothing Then Continue For
             If uprof.SoilIndex <> 0 Then
                 If uprof.SoilIndex <> MySoilIndex Then
@@ -453,7 +453,7 @@ Partial Module ModMain
         If DS.SuProfileTags.Count = 0 Then Exit Sub
         If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Exit Sub
         For Each t In DS.SuProfileTags
-            Dim uprof = MOD_SuProfile.SuProfile.ReturnFromTag(t, L)
+            Dim uprof = ProfileStore.Profile.ReturnFromTag(t, L)
             If uprof Is Nothing Then Continue For
             If uprof.SoilIndex <> 0 Then
                 If uprof.SoilIndex <> MySoilIndex Then

@@ -181,7 +181,7 @@ Module MOD_3D_Project
             If (StoneColumnSections.Count <= 0) Then
 
 
-                Dim NewStoneCol As New MOD_StoneColumn.StoneColumn
+                Dim NewStoneCol As New StoneColumnCalculator.StoneColumn
 
                 NewStoneCol.Name = "Encased stone column"
 
@@ -234,8 +234,8 @@ Module MOD_3D_Project
 
             ' The last argument is the element name that ReadToXML matches on; the argument before
             ' it names each item.
-            MOD_StoneColumn.StoneColumn.WriteXMLlist(w, StoneColumnSections, "List", "StoneColumnSections")
-            MOD_Geogrids.Geotextile.WriteXMLlist(w, GeoTextiles, "List", "GeoTextiles")
+            StoneColumnCalculator.StoneColumn.WriteXMLlist(w, StoneColumnSections, "List", "StoneColumnSections")
+            ReinforcementLists.GeoTextile.WriteXMLlist(w, GeoTextiles, "List", "GeoTextiles")
             ' The argument order differs from the two calls above: here the item tag comes before
             ' the list.
             MOD_ExternalLoadImporter.ExternalLoadImporter.WriteXMLlist(w, "List", LoadImports, "LoadImports")
@@ -243,7 +243,7 @@ Module MOD_3D_Project
             MOD_PileFins.PileFinConfiguration.WriteListXML(w, PileFinConfigs, "Fins", "PileFinConfigs")
 
             ' SuProfiles take only the section name.
-            MOD_SuProfile.SuProfile.WriteXMLlist(w, SuProfiles, "SuProfiles")
+            ProfileStore.Profile.WriteXMLlist(w, SuProfiles, "SuProfiles")
 
 
             ' This value belongs to MOD_SteelBeams rather than to this project, so it is shared by
@@ -273,15 +273,15 @@ Module MOD_3D_Project
             ' These lists are replaced before reading, so a file that lacks an element gives an
             ' empty list rather than keeping the previous project's data. Soils, Borings, CPTlogs
             ' and the other lists are not touched by this method.
-            StoneColumnSections = New List(Of MOD_StoneColumn.StoneColumn)
-            GeoTextiles = New List(Of MOD_Geogrids.Geotextile)
+            StoneColumnSections = New List(Of StoneColumnCalculator.StoneColumn)
+            GeoTextiles = New List(Of ReinforcementLists.GeoTextile)
             LoadImports = New List(Of MOD_ExternalLoadImporter.ExternalLoadImporter)
             PileFinConfigs = New List(Of MOD_PileFins.PileFinConfiguration)
 
-            SuProfiles = New List(Of MOD_SuProfile.SuProfile)
+            SuProfiles = New List(Of ProfileStore.Profile)
             ' Starts from a new MapReference, so a file without a MapRef element still leaves
             ' MapRef non-Nothing.
-            MapRef = New MOD_MapReferences.MapReference
+            MapRef = New MapDataHelpers.MapData
 
 
             For Each dmjs As Xml.XmlNode In wn
@@ -292,10 +292,10 @@ Module MOD_3D_Project
 
 
                     Case "StoneColumnSections"
-                        MOD_StoneColumn.StoneColumn.ReadXMLlist(dmjs.ChildNodes, StoneColumnSections)
+                        StoneColumnCalculator.StoneColumn.ReadXMLlist(dmjs.ChildNodes, StoneColumnSections)
 
                     Case "GeoTextiles"
-                        MOD_Geogrids.Geotextile.ReadXMLlist(dmjs.ChildNodes, GeoTextiles)
+                        ReinforcementLists.GeoTextile.ReadXMLlist(dmjs.ChildNodes, GeoTextiles)
 
                     Case "LoadImports"
                         MOD_ExternalLoadImporter.ExternalLoadImporter.ReadXMLlist(dmjs.ChildNodes, LoadImports)
@@ -305,7 +305,7 @@ Module MOD_3D_Project
                         MOD_PileFins.PileFinConfiguration.ReadListXML(dmjs.ChildNodes, PileFinConfigs)
 
                     Case "SuProfiles"
-                        MOD_SuProfile.SuProfile.ReadXMLlist(dmjs.ChildNodes, SuProfiles)
+                        ProfileStore.Profile.ReadXMLlist(dmjs.ChildNodes, SuProfiles)
 
 
                     Case "MapRef"
@@ -1559,9 +1559,9 @@ Module MOD_3D_Project
                     ' The new boring starts as a copy of the boring at CurBoringIndex, with the
                     ' same CopyTo flags as in ExportSingleCPTlog, and is then filled by the
                     ' profiler.
-                    Dim newB As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+                    Dim newB As BoringHelpers.Boring = New BoringHelpers.Boring(False)
 
-                    Dim OriginalB As MOD_BoringClass.Boring = Borings(CurBoringIndex)
+                    Dim OriginalB As BoringHelpers.Boring = Borings(CurBoringIndex)
                     OriginalB.CopyTo(newB, False, True)
 
                     ' Each log's own z is passed as the elevation reference. ResetSoils is False,
@@ -1678,7 +1678,7 @@ Module MOD_3D_Project
                 AskScriptCode = ("Would you like to add a new borehole for the imported properties? Otherwise, the current boring will be reset.")
 
 
-                Dim newB As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+                Dim newB As BoringHelpers.Boring = New BoringHelpers.Boring(False)
 
 
 
@@ -1687,7 +1687,7 @@ Module MOD_3D_Project
                 ' on an empty list.
                 If (CurBoringIndex > (Borings.Count - 1)) Then 'create a new boring and add it
 
-                    Dim newBoring As New MOD_BoringClass.Boring(False)
+                    Dim newBoring As New BoringHelpers.Boring(False)
                     newBoring.Name = "B1"
                     ' Layer 1 of the placeholder boring is given OCR 1 and Ko 0.5 before it is
                     ' used as the copy source.
@@ -1696,7 +1696,7 @@ Module MOD_3D_Project
                     Borings.Add(newBoring)
 
                 End If
-                Dim OriginalB As MOD_BoringClass.Boring = Borings(CurBoringIndex)
+                Dim OriginalB As BoringHelpers.Boring = Borings(CurBoringIndex)
 
                 ' The profiler works on a copy, so the original boring is unchanged until the
                 ' branch below decides where the result goes.

@@ -795,7 +795,7 @@ Friend Class Pier
                 Dim RotationB As Double = 0 * Math.Sqrt(camera.x ^ 2 + camera.y ^ 2 + camera.z ^ 2)
 
                 ' One boring, taken at x = 0, serves every footing of the pier.
-                Dim Boring As MOD_BoringClass.Boring = DesignSections(nDS).BoringAtX(0, stg, MOD_3D_Project.Project3D.Soils)
+                Dim Boring As BoringHelpers.Boring = DesignSections(nDS).BoringAtX(0, stg, MOD_3D_Project.Project3D.Soils)
 
                 ' Boring layers are 1-based, from 1 to Nlayers.
                 For index1 As Integer = 1 To Boring.Nlayers

@@ -310,7 +310,7 @@ Partial Module MOD_PileClass
                             If Math.Round(TETA_I, 3) < Math.PI Then Exit For
 
 
-                            Dim P_LIST As List(Of Node3D) = MyFinConfig.GenerateDrawNodePositionsHelicalFull(LEMBED_START, DPILE, MyI, ALFA_B, Z, X, MyTB.MyFin.LSTART, MyTB.Dp, TETA_I, RAD(AnglePlan))
+                            Dim P_LIST As List(Of SlabReinforcement.SlabPoint) = MyFinConfig.GenerateDrawNodePositionsHelicalFull(LEMBED_START, DPILE, MyI, ALFA_B, Z, X, MyTB.MyFin.LSTART, MyTB.Dp, TETA_I, RAD(AnglePlan))
 
                             ' A path needs at least two nodes.
                             If P_LIST.Count > 1 Then

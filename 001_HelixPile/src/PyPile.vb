@@ -19,7 +19,7 @@ Partial Module MOD_PyPile
         Private lprestress As Single
 
         Public Sub addPointLoads(ByRef loads As LoadGroup, ByVal stage As Integer)
-            PointLoads.Add(New ForceLoad)
+            PointLoads.Add(New NodeLoad)
             Dim PointLoad As Double = loads.TotalLoadXmax(stage)
             ' Keeps whichever extreme has the larger magnitude, with its sign. For example, max 10
             ' and min -15 give -15. Y uses the same rule.
@@ -52,7 +52,7 @@ Partial Module MOD_PyPile
             If IsNothing(loads.MyLoads) = False Then
                 For i = 0 To loads.MyLoads.Count - 1
                     If (loads.MyLoads(i).isDynamicExcitation = True) Then
-                        PointDynamicLoads.Add(New ForceLoad)
+                        PointDynamicLoads.Add(New NodeLoad)
                         PointDynamicLoads.Last.excitationid = loads.MyLoads(i).excitationMultiplierId
                         PointDynamicLoads.Last.Px = loads.MyLoads(i).FX(stage)
                         PointDynamicLoads.Last.Py = loads.MyLoads(i).FY(stage)

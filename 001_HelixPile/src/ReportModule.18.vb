@@ -220,7 +220,7 @@ Partial Module ReportModule
             Try
                 Dim Rd As New ReportBuilder2
                 Dim s = CountryLookup.DesignSections(sectionIndex)
-                Dim loads As List(Of Global.LineLoads.LineLoad) = s.LineLoads
+                Dim loads As List(Of Global.HelixPile.LineLoads.LineLoad) = s.LineLoads
 
                 Dim titleLabel As DevExpress.XtraReports.UI.XRLabel = Rd.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextBlocks.getBlock("دسته خطبار های اعمال شده", "Active Line Loads"), TitleFont)
                 titleLabel.Borders = CType(BinaryResources.GetInt(19), DevExpress.XtraPrinting.BorderSide)

@@ -248,7 +248,7 @@ Partial Module Reports
                 XX = 264
                 lstr(XX)
 
-                Dim MyDS As New ConcreteDetailedSection
+                Dim MyDS As New SectionAnalysis.SectionState
 
                 '--------------------------------
                 ' 1.0 section dimensions
@@ -277,7 +277,7 @@ Partial Module Reports
                     Dim MyBmp As New Bitmap(wDraw, hDraw)
                     Dim g As Graphics = Graphics.FromImage(MyBmp)
 
-                    Dim myInfo As New ProjectInformation
+                    Dim myInfo As New ProjectInfoHelper.ProjectInfo2
                     ' The same scale is passed to Draw, so the drawing is fitted to the 700 by 350
                     ' pixel bitmap.
                     Dim sc As Double = MyDS.SetDrawScale(0, 0, hDraw, wDraw, myInfo)
@@ -324,7 +324,7 @@ Partial Module Reports
                                 Next
                             End If
                         Else
-                            Dim MyBM As New List(Of SteelBeam)
+                            Dim MyBM As New List(Of SteelBeamXml.SteelBeamSection)
                             Dim MyInt As New List(Of String)
                             ' MyBM and MyInt are filled in step, so entry ii of each refers to the
                             ' same beam.

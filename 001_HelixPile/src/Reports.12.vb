@@ -141,8 +141,8 @@ Partial Module Reports
                         MOD_Helical.Show_ResultCylinder = True
                         MOD_Helical.Show_ResultPlates = False
 
-                        Dim MyXY As GraphSetting = thisDs.GlobalXY
-                        Dim DsProjectInfo As ProjectInformation = thisDs.MyInfo
+                        Dim MyXY As GraphDrawing2.GraphSettings = thisDs.GlobalXY
+                        Dim DsProjectInfo As ProjectInfoHelper.ProjectInfo2 = thisDs.MyInfo
                         thisDs.Supports(iH).MyPile.SetProjectInfoForPile(DsProjectInfo, i, thisDs)
                         ' Scaled with the bitmap. CInt rounds half to even, so 25 * 2.5 = 62.5
                         ' becomes 62.
@@ -376,8 +376,8 @@ Partial Module Reports
                         MOD_Helical.Show_ResultCylinder = True
                         MOD_Helical.Show_ResultPlates = False
 
-                        Dim DsProjectInfo As ProjectInformation
-                        Dim MyXY As GraphSetting = thisDs.GlobalXY
+                        Dim DsProjectInfo As ProjectInfoHelper.ProjectInfo2
+                        Dim MyXY As GraphDrawing2.GraphSettings = thisDs.GlobalXY
                         DsProjectInfo = thisDs.MyInfo
                         Dim thisPile As Pile = thisDs.Supports(iH)
 

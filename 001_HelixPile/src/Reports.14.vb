@@ -313,7 +313,7 @@ Partial Module Reports
                 ' An inactive stage throws and returns Nothing rather than an empty section.
                 If Not SP.IsActive(MyN) Then Throw New Exception
 
-                Dim MyXML As New MyXML_Result
+                Dim MyXML As New FormulaFormatting.FractionBuilder
 
                 Dim label = rb.addLine(SECTION_TITLE_LEFT, 600, "Detailed calculations for design section " & DSname, SECTION_TITLE_FONT)
                 label.Borders = DevExpress.XtraPrinting.BorderSide.Bottom

@@ -153,11 +153,11 @@ Partial Module Reports
                     ' Drilled and driven concrete piles get no interaction diagram. Every other
                     ' non-helical section type adds one after its section table.
                     If Not (NonHelicalSections(j).SectionType = ModMain.NonHelicalAnchorSectionType.ConcreteDrilledPile Or NonHelicalSections(j).SectionType = ModMain.NonHelicalAnchorSectionType.ConcreteDrivenPile) Then
-                        Dim CDET As MOD_ConcreteDetailSection.ConcreteDetailedSection
+                        Dim CDET As SectionAnalysis.SectionState
                         ' An exception while building the envelope is swallowed, so that segment
                         ' simply has no diagram and the loop goes on.
                         Try
-                            CDET = New MOD_ConcreteDetailSection.ConcreteDetailedSection : CDET = NonHelicalSections(j).getDetailedSection
+                            CDET = New SectionAnalysis.SectionState : CDET = NonHelicalSections(j).getDetailedSection
                             SubReport.AddDetaileSectionEnvelopeToReport(REP1, CDET)
                         Catch ex As Exception
                         End Try

@@ -69,7 +69,7 @@ Module MOD_SlabStripGenerator
                     myStrips.Add(GenerateStripAtX(x1, x2, FT.By / 2, -FT.By / 2))
                     iLastCenter = myStrips.Count - 1
                     myStrips(iLastCenter).UsePileRef = True
-                    myStrips(iLastCenter).RefPT = New Node3D With {.X = f.Piles(columnIndices(0)).localX, .Y = f.Piles(columnIndices(0)).localY}
+                    myStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = f.Piles(columnIndices(0)).localX, .Y = f.Piles(columnIndices(0)).localY}
                     myStrips(iLastCenter).PileRefIndex = columnIndices(0)
                     myStrips(iLastCenter).PileRefTag = f.Piles(columnIndices(0)).GetPileName
                     ' A column lying inside or at the right edge of the previous strip (Xr(i) <=
@@ -89,7 +89,7 @@ Module MOD_SlabStripGenerator
                                 myStrips.Add(GenerateStripAtX(x1, x2, FT.By / 2, -FT.By / 2))
                                 iLastCenter = myStrips.Count - 1
                                 myStrips(iLastCenter).UsePileRef = True
-                                myStrips(iLastCenter).RefPT = New Node3D With {.X = f.Piles(columnIndices(i)).localX, .Y = f.Piles(columnIndices(i)).localY}
+                                myStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = f.Piles(columnIndices(i)).localX, .Y = f.Piles(columnIndices(i)).localY}
                                 myStrips(iLastCenter).PileRefIndex = columnIndices(i)
                                 myStrips(iLastCenter).PileRefTag = f.Piles(columnIndices(i)).GetPileName
                             End If
@@ -158,7 +158,7 @@ Module MOD_SlabStripGenerator
                     myHorStrips.Add(GenerateStripAtY(x1, x2, -FT.BX / 2, FT.BX / 2))
                     iLastCenter = myHorStrips.Count - 1
                     myHorStrips(iLastCenter).UsePileRef = True
-                    myHorStrips(iLastCenter).RefPT = New Node3D With {.X = f.Piles(rowIndices(0)).localX, .Y = f.Piles(rowIndices(0)).localY}
+                    myHorStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = f.Piles(rowIndices(0)).localX, .Y = f.Piles(rowIndices(0)).localY}
                     myHorStrips(iLastCenter).PileRefIndex = rowIndices(0)
                     myHorStrips(iLastCenter).PileRefTag = f.Piles(rowIndices(0)).GetPileName
                     For i = 1 To Yr.Count - 1
@@ -172,7 +172,7 @@ Module MOD_SlabStripGenerator
                                 myHorStrips.Add(GenerateStripAtY(x1, x2, -FT.BX / 2, FT.BX / 2))
                                 iLastCenter = myHorStrips.Count - 1
                                 myHorStrips(iLastCenter).UsePileRef = True
-                                myHorStrips(iLastCenter).RefPT = New Node3D With {.X = f.Piles(rowIndices(i)).localX, .Y = f.Piles(rowIndices(i)).localY}
+                                myHorStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = f.Piles(rowIndices(i)).localX, .Y = f.Piles(rowIndices(i)).localY}
                                 myHorStrips(iLastCenter).PileRefIndex = rowIndices(i)
                                 myHorStrips(iLastCenter).PileRefTag = f.Piles(rowIndices(i)).GetPileName
                             End If
@@ -241,7 +241,7 @@ Module MOD_SlabStripGenerator
         Public Shared Function GenerateStripAtX(ByRef xmin As Double, ByRef xMax As Double,
                                          ByRef Ytop As Double, ByRef YBot As Double) As SlabStrip
             Dim ls As New SlabStrip
-            Dim myseg As SlabStripSegment
+            Dim myseg As StripModel.StripSegment
             ls.RefPT.X = 0.0#
             ls.RefPT.Y = 0.0#
             ls.RefPT.Z = 0.0#
@@ -253,7 +253,7 @@ Module MOD_SlabStripGenerator
             ls.N2.Y = YBot
             ls.N2.X = ls.N1.X
             ls.Width = xMax - xmin
-            myseg = New SlabStripSegment(ls.N1, ls.N2, ls.Width)
+            myseg = New StripModel.StripSegment(ls.N1, ls.N2, ls.Width)
             ls.Strips.Add(myseg)
             Return ls
         End Function
@@ -301,7 +301,7 @@ Module MOD_SlabStripGenerator
         Public Shared Function GenerateStripAtY(ByRef Ymin As Double, ByRef Ymax As Double,
                          ByRef xLEFT As Double, ByRef xRIGHT As Double) As SlabStrip
             Dim ls As New SlabStrip
-            Dim myseg As SlabStripSegment
+            Dim myseg As StripModel.StripSegment
             ls.RefPT.X = 0.0#
             ls.RefPT.Y = 0.0#
             ls.RefPT.Z = 0.0#
@@ -311,7 +311,7 @@ Module MOD_SlabStripGenerator
             ls.N2.Y = ls.N1.Y
             ls.N2.X = xRIGHT
             ls.Width = Ymax - Ymin
-            myseg = New SlabStripSegment(ls.N1, ls.N2, ls.Width)
+            myseg = New StripModel.StripSegment(ls.N1, ls.N2, ls.Width)
             ls.Strips.Add(myseg)
             Return ls
         End Function
@@ -426,7 +426,7 @@ Module MOD_SlabStripGenerator
                     If LS IsNot Nothing Then myStrips.Add(LS)
                     iLastCenter = myStrips.Count - 1
                     myStrips(iLastCenter).UsePileRef = True
-                    myStrips(iLastCenter).RefPT = New Node3D With {.X = F.Piles(columnIndices(0)).localX, .Y = F.Piles(columnIndices(0)).localY}
+                    myStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = F.Piles(columnIndices(0)).localX, .Y = F.Piles(columnIndices(0)).localY}
                     myStrips(iLastCenter).PileRefIndex = columnIndices(0)
                     myStrips(iLastCenter).PileRefTag = F.Piles(columnIndices(0)).GetPileName
 
@@ -443,7 +443,7 @@ Module MOD_SlabStripGenerator
                                     myStrips.Add(LS2)
                                     iLastCenter = myStrips.Count - 1
                                     myStrips(iLastCenter).UsePileRef = True
-                                    myStrips(iLastCenter).RefPT = New Node3D With {.X = F.Piles(columnIndices(i)).localX, .Y = F.Piles(columnIndices(i)).localY}
+                                    myStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = F.Piles(columnIndices(i)).localX, .Y = F.Piles(columnIndices(i)).localY}
                                     myStrips(iLastCenter).PileRefIndex = columnIndices(i)
                                     myStrips(iLastCenter).PileRefTag = F.Piles(columnIndices(i)).GetPileName
 
@@ -512,7 +512,7 @@ Module MOD_SlabStripGenerator
                     If LS IsNot Nothing Then myHorStrips.Add(LS)
                     iLastCenter = myHorStrips.Count - 1
                     myHorStrips(iLastCenter).UsePileRef = True
-                    myHorStrips(iLastCenter).RefPT = New Node3D With {.X = F.Piles(rowIndices(0)).localX, .Y = F.Piles(rowIndices(0)).localY}
+                    myHorStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = F.Piles(rowIndices(0)).localX, .Y = F.Piles(rowIndices(0)).localY}
                     myHorStrips(iLastCenter).PileRefIndex = rowIndices(0)
                     myHorStrips(iLastCenter).PileRefTag = F.Piles(rowIndices(0)).GetPileName
                     For i = 1 To Yr.Count - 1
@@ -529,7 +529,7 @@ Module MOD_SlabStripGenerator
                                     myHorStrips.Add(LS2)
                                     iLastCenter = myHorStrips.Count - 1
                                     myHorStrips(iLastCenter).UsePileRef = True
-                                    myHorStrips(iLastCenter).RefPT = New Node3D With {.X = F.Piles(rowIndices(i)).localX, .Y = F.Piles(rowIndices(i)).localY}
+                                    myHorStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = F.Piles(rowIndices(i)).localX, .Y = F.Piles(rowIndices(i)).localY}
                                     myHorStrips(iLastCenter).PileRefIndex = rowIndices(i)
                                     myHorStrips(iLastCenter).PileRefTag = F.Piles(rowIndices(i)).GetPileName
                                 End If
@@ -671,8 +671,8 @@ Module MOD_SlabStripGenerator
             For i = 0 To a1y.GetUpperBound(0) Step 2
                 If i + 1 > a1y.Count - 1 Then Exit For
 
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 With N1
                     .X = xIntercept1
                     .Y = a1y(i)
@@ -686,7 +686,7 @@ Module MOD_SlabStripGenerator
                 ' After the loop, N1 and N2 hold the last pair rather than YT1 and YB1.
                 ls.N1 = N1.Clone
                 ls.N2 = N2.Clone
-                Dim myseg As New SlabStripSegment(ls.N1, ls.N2, ls.Width)
+                Dim myseg As New StripModel.StripSegment(ls.N1, ls.N2, ls.Width)
                 ls.Strips.Add(myseg)
 
             Next
@@ -772,8 +772,8 @@ Module MOD_SlabStripGenerator
             ' Crossings are paired along x in the same way as the X version.
             For i = 0 To a1x.GetUpperBound(0) Step 2
                 If i + 1 > a1x.Count - 1 Then Exit For
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 With N1
                     .X = a1x(i)
                     .Y = yIntercept1
@@ -785,7 +785,7 @@ Module MOD_SlabStripGenerator
                 End With
                 ls.N1 = N1.Clone
                 ls.N2 = N2.Clone
-                Dim myS As New SlabStripSegment(ls.N1, ls.N2, ls.Width)
+                Dim myS As New StripModel.StripSegment(ls.N1, ls.N2, ls.Width)
                 ls.Strips.Add(myS)
 
             Next
@@ -868,7 +868,7 @@ Module MOD_SlabStripGenerator
             Dim i As Integer
             ' Create one result set per load case in R, so RES(i) lines up with R(i).
             For i = 0 To iMax
-                Dim SSR As New SlabStripResults
+                Dim SSR As New StripModel.StripResults
                 SSR.Reset(n)   'pass the 4 node coordinates for the segment results
                 'now read the Res values and update the coordinates
                 SSR.SetCoordinates(o.N1global, o.N2global, n)
@@ -903,7 +903,7 @@ Module MOD_SlabStripGenerator
             o.RES.Clear()
             Dim i As Integer
             For i = 0 To Lcs
-                Dim SSR As New SlabStripResults
+                Dim SSR As New StripModel.StripResults
                 SSR.Reset(n)   'pass the 4 node coordinates for the segment results
                 'now read the Res values and update the coordinates
                 SSR.SetCoordinates(o.N1global, o.N2global, n)
@@ -941,13 +941,13 @@ Module MOD_SlabStripGenerator
             ' over DX, rounded, at least 1. Example: Width 1.2 and DX 0.25 give 2.4, so N = 2.
             N = CType((0.5 * Width / DX), Integer)
             N = Math.Max(N, 1)
-            Dim NL As New List(Of SlabStripResults)
+            Dim NL As New List(Of StripModel.StripResults)
             Dim j As Integer
             For j = 0 To N - 1
-                Dim SSRL As New SlabStripResults
+                Dim SSRL As New StripModel.StripResults
                 SSRL.Reset(iMax)
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 N1 = o.N1global.Clone
                 N2 = o.N2global.Clone
                 Dim Delta As Double
@@ -961,10 +961,10 @@ Module MOD_SlabStripGenerator
             Next
             Dim k As Integer
             For k = 0 To N
-                Dim SSRL As New SlabStripResults
+                Dim SSRL As New StripModel.StripResults
                 SSRL.Reset(iMax)
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 N1 = o.N1global.Clone
                 N2 = o.N2global.Clone
                 Dim Delta As Double
@@ -1034,13 +1034,13 @@ Module MOD_SlabStripGenerator
             Dim N As Integer
             N = CType((0.5 * Width / DX), Integer)
             N = Math.Max(N, 1)
-            Dim NL As New List(Of SlabStripResults)
+            Dim NL As New List(Of StripModel.StripResults)
             Dim j As Integer
             For j = 0 To N - 1
-                Dim SSRL As New SlabStripResults
+                Dim SSRL As New StripModel.StripResults
                 SSRL.Reset(iMax)
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 N1 = o.N1global.Clone
                 N2 = o.N2global.Clone
                 Dim Delta As Double
@@ -1053,10 +1053,10 @@ Module MOD_SlabStripGenerator
             Next
             Dim k As Integer
             For k = 0 To N
-                Dim SSRL As New SlabStripResults
+                Dim SSRL As New StripModel.StripResults
                 SSRL.Reset(iMax)
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 N1 = o.N1global.Clone
                 N2 = o.N2global.Clone
                 Dim Delta As Double
@@ -1161,7 +1161,7 @@ Module MOD_SlabStripGenerator
 
                 ' myIndex limits the case index to NR for the UseWallFS test.
                 myIndex = Math.Min(i, NR)
-                Dim MYSOIL As General_SoilCode
+                Dim MYSOIL As SoilCodeDefaults.SoilCodeSet
                 Reset_SoilCode(MYSOIL)
                 DS.Return_TempUserCode(i, DS.Return_UserCodeIndex, MYSOIL)
                 Dim F As Double = 1.0
@@ -1333,7 +1333,7 @@ Module MOD_SlabStripGenerator
             CSB.Fy = RebarSteel(CSB.RebarMatIndex).Fb
             CSB.Pass_Fcd_Fyd(CC)
             CSB.E = Concrete(CSB.ConcMatIndex).E
-            Dim CL As New MOD_ConcreteDetailSection.ConcreteDetailedSection
+            Dim CL As New SectionAnalysis.SectionState
             Dim MbotEnv As Double
             Dim MtopEnv As Double
             Dim IsSpecial As Boolean
@@ -1362,7 +1362,7 @@ Module MOD_SlabStripGenerator
             End If
             CRS.Code_Selected = j
             Dim mc As Integer = CC.Index
-            Dim BB As New MOD_XmlResults.MyXML_Result
+            Dim BB As New FormulaFormatting.FractionBuilder
 
             Dim BE As New BeamLoad
             BE.Mx = 1.0
@@ -1455,8 +1455,8 @@ Module MOD_SlabStripGenerator
 
                             YT = -0.5 * o.Width + 0.5 * DY + DY * (i - 1)
                             'Now offset
-                            Dim N1 As New Node3D
-                            Dim N2 As New Node3D
+                            Dim N1 As New SlabReinforcement.SlabPoint
+                            Dim N2 As New SlabReinforcement.SlabPoint
                             N1.Z = ELref + R.C * MyI.ConvDX
                             N2.Z = ELref + R.C * MyI.ConvDX
                             N1 = OffSetNode3DRad(st.N1global, YT, ANgB, 0.0)
@@ -1489,7 +1489,7 @@ Module MOD_SlabStripGenerator
                             ' N2.
                             N1.Z = ELref + R.C * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
-                            Dim myrebar As New Rebar3D
+                            Dim myrebar As New StripModel.PlacedRebar
                             myrebar.R = R.R
                             ' The offset and cover are stored on the bar so it can be placed again
                             ' from the strip nodes.
@@ -1527,8 +1527,8 @@ Module MOD_SlabStripGenerator
 
                             YT = -0.5 * o.Width + 0.5 * DY + DY * (i - 1)
                             'Now offset
-                            Dim N1 As New Node3D
-                            Dim N2 As New Node3D
+                            Dim N1 As New SlabReinforcement.SlabPoint
+                            Dim N2 As New SlabReinforcement.SlabPoint
                             N1.Z = ELref + t - R.C * MyI.ConvDX
                             N2.Z = ELref + t - R.C * MyI.ConvDX
                             N1 = OffSetNode3DRad(st.N1global, YT, ANgB, 0.0)
@@ -1557,7 +1557,7 @@ Module MOD_SlabStripGenerator
                             ' the cover.
                             N1.Z = ELref + t - R.C * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
-                            Dim myrebar As New Rebar3D
+                            Dim myrebar As New StripModel.PlacedRebar
                             myrebar.R = R.R
 
                             myrebar.c = YB
@@ -1594,8 +1594,8 @@ Module MOD_SlabStripGenerator
 
                             YT = -0.5 * o.Width + 0.5 * DY + DY * (i - 1)
                             'Now offset
-                            Dim N1 As New Node3D
-                            Dim N2 As New Node3D
+                            Dim N1 As New SlabReinforcement.SlabPoint
+                            Dim N2 As New SlabReinforcement.SlabPoint
                             N1.Z = ELref + R.C * MyI.ConvDX
                             N2.Z = ELref + R.C * MyI.ConvDX
                             ' Bars of non-pile strips follow this segment's own nodes, so they
@@ -1614,7 +1614,7 @@ Module MOD_SlabStripGenerator
 
                             N1.Z = ELref + R.C * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
-                            Dim myrebar As New Rebar3D
+                            Dim myrebar As New StripModel.PlacedRebar
                             myrebar.R = R.R
                             myrebar.c = YB
                             myrebar.offset = YT
@@ -1651,8 +1651,8 @@ Module MOD_SlabStripGenerator
 
                             YT = -0.5 * o.Width + 0.5 * DY + DY * (i - 1)
                             'Now offset
-                            Dim N1 As New Node3D
-                            Dim N2 As New Node3D
+                            Dim N1 As New SlabReinforcement.SlabPoint
+                            Dim N2 As New SlabReinforcement.SlabPoint
                             N1.Z = ELref + t - R.C * MyI.ConvDX
                             N2.Z = ELref + t - R.C * MyI.ConvDX
                             N1 = OffSetNode3DRad(o.N1global, YT, ANgB, 0.0)
@@ -1662,7 +1662,7 @@ Module MOD_SlabStripGenerator
                             N2 = OffSetNode3DRad(N2, -YB, AngT, 0.0)
                             N1.Z = ELref + t - R.C * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
-                            Dim myrebar As New Rebar3D
+                            Dim myrebar As New StripModel.PlacedRebar
                             myrebar.R = R.R
                             myrebar.offset = YT
                             myrebar.c = YB
@@ -1695,8 +1695,8 @@ Module MOD_SlabStripGenerator
             For Each rb In o.RPLACEDbot
                 Dim YT As Double
                 YT = rb.offset
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 N1.Z = ELref + rb.c
                 N2.Z = ELref + rb.c
                 N1 = OffSetNode3DRad(o.N1global, YT, ANgB, 0.0)
@@ -1712,8 +1712,8 @@ Module MOD_SlabStripGenerator
             For Each rb In o.RPLACEDtop
                 Dim YT As Double
                 YT = rb.offset
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 N1.Z = ELref + T - rb.c
                 N2.Z = ELref + T - rb.c
                 N1 = OffSetNode3DRad(o.N1global, YT, ANgB, 0.0)
@@ -1899,7 +1899,7 @@ Module MOD_SlabStripGenerator
             Dim HasDesignErrors As Boolean = False
             Dim C_Criteria As Integer
             Dim IsDActuation As Boolean = False  'for Design section
-            Dim MYSOIL As New General_SoilCode
+            Dim MYSOIL As New SoilCodeDefaults.SoilCodeSet
             Dim S As Integer = 0
             MYSOIL.ResetCases(S)
             C_Criteria = -1
@@ -2216,13 +2216,13 @@ Module MOD_SlabStripGenerator
             ' plate do not enter.
             If LookAtTension = True Then dZa = 0.5 * (p.EmbedmentIntoCap) * MyI.ConvDX
 
-            Dim Outerpoly As List(Of Node3D)
+            Dim Outerpoly As List(Of SlabReinforcement.SlabPoint)
             ' Ang turns the pile outline by the footing THETA minus the pile localROT, converted
             ' with RAD.
             Dim dLocalAng As Double = F.THETA - p.localROT
             Dim Ang As Double
             Ang = RAD(dLocalAng)
-            Outerpoly = New List(Of Node3D)
+            Outerpoly = New List(Of SlabReinforcement.SlabPoint)
             Dim LX As Double
             Dim LY As Double
             If p.MyPile.IsHelical Then
@@ -2253,7 +2253,7 @@ Module MOD_SlabStripGenerator
 
                 i = p.MyPile.MyPile.Li(0).NonHelicalIndex
                 CopySections(NonHelicalSections(i).getConcreteSection, CSB)
-                Dim Rdetail As New MOD_ConcreteDetailSection.ConcreteDetailedSection
+                Dim Rdetail As New SectionAnalysis.SectionState
                 Rdetail.SetFromConcreteSection(CSB, 0.0, True, False, True, 0, CSB.IsBeam, 1, Concrete, ModMain.RebarSteel, Project3D.GeneralInfo)
                 Select Case CSB.Type
                     Case eConcreteSectionType.Circular_Composite_RC
@@ -2290,7 +2290,7 @@ Module MOD_SlabStripGenerator
                     Case Else
                         'generate a path from the concrete composite region
                         For i = 1 To Rdetail.MyPoly.polygons(1).vertex.Count - 1
-                            Outerpoly.Add(New Node3D With {.X = Rdetail.MyPoly.polygons(1).vertex(i).x, .Y = Rdetail.MyPoly.polygons(1).vertex(i).y})
+                            Outerpoly.Add(New SlabReinforcement.SlabPoint With {.X = Rdetail.MyPoly.polygons(1).vertex(i).x, .Y = Rdetail.MyPoly.polygons(1).vertex(i).y})
 
                         Next
 
@@ -2310,7 +2310,7 @@ Module MOD_SlabStripGenerator
 
             End If
             'we need to generate an inner path
-            Dim Innerpoly As New List(Of Node3D)
+            Dim Innerpoly As New List(Of SlabReinforcement.SlabPoint)
             ' Offset the outline by -dZa to get the checked perimeter. The footing outline trims
             ' it below.
             Innerpoly = Offset_NodePathXYplane(Outerpoly, -dZa, False)
@@ -2335,13 +2335,13 @@ Module MOD_SlabStripGenerator
             shortestPath = CalculateShortestPath(OuterFooting, polyInnerPile)
             If shortestPath IsNot Nothing Then
                 For Each gg In shortestPath
-                    Dim NN As New List(Of Node3D)
+                    Dim NN As New List(Of SlabReinforcement.SlabPoint)
                     For Each v In gg.vertex
-                        NN.Add(New Node3D With {.X = v.x, .Y = v.y, .Z = v.z})
+                        NN.Add(New SlabReinforcement.SlabPoint With {.X = v.x, .Y = v.y, .Z = v.z})
 
 
                     Next
-                    Dim myR As New LinePath
+                    Dim myR As New StripModel.PointPath
                     myR.PTS.AddRange(NN)
                     GenerateInitialPunchingZone.PERS.Add(myR)
 
@@ -2349,7 +2349,7 @@ Module MOD_SlabStripGenerator
                 ' An empty result means nothing was trimmed, so the whole offset path is used as a
                 ' closed loop.
                 If shortestPath.Count = 0 Then
-                    Dim Nn As New LinePath
+                    Dim Nn As New StripModel.PointPath
                     Nn.PTS.AddRange(Innerpoly)
                     If Innerpoly.Count > 0 Then
                         ' Close the loop by repeating the first node when the last node does not
@@ -2362,7 +2362,7 @@ Module MOD_SlabStripGenerator
 
             Else
                 'just add the path
-                Dim myR As New LinePath
+                Dim myR As New StripModel.PointPath
                 myR.PTS.AddRange(Innerpoly)
                 If Innerpoly.Count > 0 Then
                     If Not Innerpoly(0).NodeMatchesToPlan(Innerpoly(Innerpoly.Count - 1), 8) Then myR.PTS.Add(Innerpoly(0).Clone)
@@ -2931,7 +2931,7 @@ Module MOD_SlabStripGenerator
             'Calculate punching zones
             Dim a As New MOD_RCsolver_Calculations.RCsolver
             Dim fc As Double = Concrete(F.ConcMatIndex).Fc
-            Dim res As New MOD_XmlResults.MyXML_Result
+            Dim res As New FormulaFormatting.FractionBuilder
             ' For ACI codes one stress is used for all perimeters, converted by ConvEA·ConvLD².
             ' For other codes it is recomputed for each perimeter below.
             Dim varstress As Double = a.ACI_318_2019_PunchingShearStressVc(fc, res, DS.ProjectInfo)
@@ -2951,13 +2951,13 @@ Module MOD_SlabStripGenerator
                     'get the factors from the DS
                     If d.REFpt Is Nothing Then
                         ' Without a reference point, the pile position and its Z are used.
-                        d.REFpt = New Node3D With {.X = F.Piles(d.iPILE).MyPile.X, .Y = F.Piles(d.iPILE).MyPile.Y, .Z = F.Piles(d.iPILE).MyPile.MyPile.Z}
+                        d.REFpt = New SlabReinforcement.SlabPoint With {.X = F.Piles(d.iPILE).MyPile.X, .Y = F.Piles(d.iPILE).MyPile.Y, .Z = F.Piles(d.iPILE).MyPile.MyPile.Z}
                     End If
                     Dim MyN As Integer = o.MyN
                     ' MyN2 limits the case index to NC for the UseWallFS test.
                     Dim MyN2 As Integer = Math.Min(MyN, NC)
 
-                    Dim soilC As New General_SoilCode
+                    Dim soilC As New SoilCodeDefaults.SoilCodeSet
                     Reset_SoilCode(soilC)
                     DS.Return_TempUserCode(MyN, DS.Return_UserCodeIndex, soilC)
                     Dim F_WALL As Double = 1.0
@@ -2996,7 +2996,7 @@ Module MOD_SlabStripGenerator
                     Dim MyN As Integer = o.MyN
                     Dim MyN2 As Integer = Math.Min(MyN, NC)
 
-                    Dim soilC As New General_SoilCode
+                    Dim soilC As New SoilCodeDefaults.SoilCodeSet
                     Reset_SoilCode(soilC)
                     DS.Return_TempUserCode(MyN, DS.Return_UserCodeIndex, soilC)
                     Dim F_WALL As Double = 1.0

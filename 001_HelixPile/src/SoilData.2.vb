@@ -241,7 +241,7 @@ Partial Public Class SoilData
             For i = 1 To _layerCount2
 
                 If Project3D.Materials(i) Is Nothing Then
-                    Project3D.Materials(i) = New EarthPressure.Soil(True)
+                    Project3D.Materials(i) = New MODsoils.Soil(True)
                 End If
                 _indexList.Add(i)
                 _layers.Add(Project3D.Materials(i).Clone(True, True)) 'make a copy en-masse'

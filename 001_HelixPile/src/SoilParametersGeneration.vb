@@ -4,8 +4,8 @@ Imports System.Text
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 Public Class SoilParametersGeneration
-    Public similarproj As New List(Of ProjectInputForGpt)
-    Public locationproj As New List(Of ProjectInputForGpt)
+    Public similarproj As New List(Of SoilParametersGeneration.ProjectInputForGpt)
+    Public locationproj As New List(Of SoilParametersGeneration.ProjectInputForGpt)
     Public My_Project_SoilData_AI As New List(Of Soil_Train_In)
 
     Public Enum UserCertainty
@@ -207,15 +207,15 @@ Public Class SoilParametersGeneration
     Public myproject As String = ""
     'Returns list Of lat$ long Of projects ID in soil project
 
-    Public Shared Function GetAllLatLong() As List(Of MapExcavationPoints)
+    Public Shared Function GetAllLatLong() As List(Of SoilParametersGeneration.MapExcavationPoints)
         Dim filePath As String = UnitConversions.ProjectFolder & "\" & "LatLong"
-        Dim ListOfMapExcavationPoints As New List(Of MapExcavationPoints)
-        Dim UniqieLocations As New List(Of MapExcavationPoints)
+        Dim ListOfMapExcavationPoints As New List(Of SoilParametersGeneration.MapExcavationPoints)
+        Dim UniqieLocations As New List(Of SoilParametersGeneration.MapExcavationPoints)
 
         Dim r As New EncryptedJsonlReader
         r.ReadEncryptedJsonlLines(filePath, EncryptionKey, Sub(line)
                                                                Try
-                                                                   Dim MapPoint = JsonConvert.DeserializeObject(Of MapExcavationPoints)(line)
+                                                                   Dim MapPoint = JsonConvert.DeserializeObject(Of SoilParametersGeneration.MapExcavationPoints)(line)
                                                                    If MapPoint IsNot Nothing Then
                                                                        ListOfMapExcavationPoints.Add(MapPoint)
 
@@ -532,7 +532,7 @@ skip:
     'The locations and other info for project B are in global datatable
 
 
-    Private Function GetSimilarityList() As List(Of ProjectInputForGpt)
+    Private Function GetSimilarityList() As List(Of SoilParametersGeneration.ProjectInputForGpt)
         'the lat and long of the file
 
         Dim filePath As String = UnitConversions.ProjectFolder & "\" & "MinProjLatLong.jsonl"
@@ -598,8 +598,8 @@ skip:
 
     End Function
 
-    Private Function createsimilarprojects(ByVal b As List(Of Project_Similarity), s As EncryptedJsonlReader, filepath As String, key As String) As List(Of ProjectInputForGpt)
-        Dim NewSimilarList As New List(Of ProjectInputForGpt)
+    Private Function createsimilarprojects(ByVal b As List(Of Project_Similarity), s As EncryptedJsonlReader, filepath As String, key As String) As List(Of SoilParametersGeneration.ProjectInputForGpt)
+        Dim NewSimilarList As New List(Of SoilParametersGeneration.ProjectInputForGpt)
 
         If File.Exists(filepath) Then
             Try
@@ -649,10 +649,10 @@ skip:
         Next
         Return -1
     End Function
-    Private Function createProjectFromjson(json As JObject, b As Project_Similarity) As ProjectInputForGpt
+    Private Function createProjectFromjson(json As JObject, b As Project_Similarity) As SoilParametersGeneration.ProjectInputForGpt
         Dim s = GenerateSoilFromJson(json)
         ' Create a Dictionary to hold the project details
-        Dim project As New ProjectInputForGpt() With {
+        Dim project As New SoilParametersGeneration.ProjectInputForGpt() With {
        .Similarity = b.similarity,
            .Distance = b.distance,
        .Soils = s

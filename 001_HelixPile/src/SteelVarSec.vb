@@ -356,7 +356,7 @@ Class SteelVarSec
         graphics.Clear(illustration.BackColor)
         'input the shapes to be rendered
         Dim D1 As Single
-        Dim steelbeam2 As MOD_SteelBeams.SteelBeam 
+        Dim steelbeam2 As SteelBeamXml.SteelBeamSection 
         if (isNonPrismatic) Then
         ' The grout diameter is interpolated the same way as the steel.
         D1 = NonHelicalSections(previousSectionId).D + (D - NonHelicalSections(previousSectionId).D) * percentage
@@ -430,7 +430,7 @@ Class SteelVarSec
     Sub ParametrizationConcreteSection()
         ' Rebuilt from scratch on every call. Run it again whenever D, ConcreteId, HasConcrete,
         ' Name or steelbeam change, or the concrete section goes stale.
-        SectionConcreteSection = New MOD_ConcreteSections.ConcreteSection(1)
+        SectionConcreteSection = New SectionModule.ConcreteSection(1)
         SectionConcreteSection.Name = Name
         SectionConcreteSection.Type = 9
         SectionConcreteSection.ConcMatIndex = ConcreteId
@@ -469,7 +469,7 @@ Class SteelVarSec
     End Sub
     Function getConcreteSection(Optional ByVal istappered = false,Optional ByVal percentage = 1)
 		if Istappered Then 
-            Dim ConcSec As New MOD_ConcreteSections.ConcreteSection(1)
+            Dim ConcSec As New SectionModule.ConcreteSection(1)
             ' Tapered sections are copied and then rescaled, so the stored SectionConcreteSection
             ' is left unchanged.
             SectionConcreteSection.Copy(ConcSec)
@@ -483,7 +483,7 @@ Class SteelVarSec
 		' Any percentage other than 1 also triggers interpolation, even when isNonPrismatic is
 		' false.
 		if isNonPrismatic or percentage <> 1 then
-            Dim pipeBeam As MOD_SteelBeams.SteelBeam = steelbeam
+            Dim pipeBeam As SteelBeamXml.SteelBeamSection = steelbeam
             ' The same linear interpolation written as −p(Dprev − D) + Dprev.
             Dim D2 As Single = -percentage * (NonHelicalSections(previousSectionId).getSteelSection.D - steelbeam.D) + NonHelicalSections(previousSectionId).getSteelSection.D
             Dim tp2 As Single = -percentage * (NonHelicalSections(previousSectionId).getSteelSection.tp - steelbeam.tP) + NonHelicalSections(previousSectionId).getSteelSection.tp
@@ -1304,7 +1304,7 @@ Class SteelVarSec
         End If
         Dim ce As Double = convE
         ' With percentage 1 and no taper, this returns the section's own steelbeam.
-        Dim steel1 As MOD_SteelBeams.SteelBeam = getSteelSection(1, 0)
+        Dim steel1 As SteelBeamXml.SteelBeamSection = getSteelSection(1, 0)
         ' Local copies shadow the fields; D here is the grout diameter.
         Dim D As Single = Me.D
         Dim ConcMatid As Integer = ConcreteId

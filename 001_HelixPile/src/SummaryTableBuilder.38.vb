@@ -149,7 +149,7 @@ Partial Module SummaryTableBuilder
 
                 Try
                     If b.LineLoads.Count > 0 Then
-                        Global.LineLoads.LineLoad.Delete_Stage_LineLoads(b.LineLoads, a, Nst)
+                        Global.HelixPile.LineLoads.LineLoad.Delete_Stage_LineLoads(b.LineLoads, a, Nst)
                     End If
                 Catch ex As Exception
 

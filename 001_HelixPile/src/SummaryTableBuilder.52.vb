@@ -78,9 +78,9 @@ Partial Friend Module SummaryTableBuilder
             Dim NumOfStages As Int32 = GetNumberOfStages()
             Dim i As Int32
             Dim ind As Int32
-            LineLoads.Add(New Global.LineLoads.LineLoad)
+            LineLoads.Add(New Global.HelixPile.LineLoads.LineLoad)
             ind = LineLoads.Count - 1
-            LineLoads(ind) = New Global.LineLoads.LineLoad
+            LineLoads(ind) = New Global.HelixPile.LineLoads.LineLoad
             LineLoads(ind).Name = ind
             LineLoads(ind).XPosition = x
             LineLoads(ind).IsSurface = False

@@ -577,7 +577,7 @@ Partial Module SummaryTableBuilder
                         n = Me.LineLoads.Count - 1
                         For i = 0 To n
 
-                            target.LineLoads.Add(New Global.LineLoads.LineLoad)
+                            target.LineLoads.Add(New Global.HelixPile.LineLoads.LineLoad)
                             Me.LineLoads(i).Copy(target.LineLoads(i), False)
 
                         Next

@@ -168,7 +168,7 @@ Module MOD_AreaLoad
                     Case "SurfaceLine"
                         ' A fresh perimeter is created, so points from an earlier read are not
                         ' kept.
-                        Me.Perim = New ModBorings.SurfaceLine
+                        Me.Perim = New SurfaceLineModule.SurfaceLine
                         Me.Perim.ReadFromXML(XMLS)
                     Case "StageAreaLoadParameters"
                         Dim l As New StageAreaLoadParameters

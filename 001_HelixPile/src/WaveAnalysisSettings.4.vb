@@ -28,10 +28,10 @@ Partial Module MOD_WavePressures
             'Input values
 
             Dim MyStage As MOD_StageClass.Stage = DS.Stages(MyN)
-            Dim Surface As New List(Of MOD_RC_Slab.Node3D)
+            Dim Surface As New List(Of SlabReinforcement.SlabPoint)
             ' The list holds only the pile point, so Surface(0) and Surface(Count - 1) are the
             ' same node and ti reaches the same X on either side.
-            Surface.Add(New MOD_RC_Slab.Node3D With {.X = HP.X, .Y = HP.Y, .Z = HP.Z})
+            Surface.Add(New SlabReinforcement.SlabPoint With {.X = HP.X, .Y = HP.Y, .Z = HP.Z})
 
             Dim Y_BOT As Double = Y_Surface(MyN, Surface(0).X, DS.Stages(MyN))
             ELBOT = Y_BOT 'Sea floor elevation at seaward distance

@@ -30,8 +30,8 @@ Partial Class genericTunnelSection
 
         Areas = New List(Of MeshPolySegment)
 
-        ExternalSections = New List(Of SegmentGroup)
-        InternalSections = New List(Of SegmentGroup)
+        ExternalSections = New List(Of PolySection)
+        InternalSections = New List(Of PolySection)
 
         Lmax = NumericConstants.GetDouble(85)
     End Sub
@@ -47,10 +47,10 @@ Partial Class genericTunnelSection
             Me.Areas.Add(a.Areas(i).copyme)
         Next
         For i = 0 To a.ExternalSections.Count - 1
-            Me.ExternalSections.Add(CType(a.ExternalSections(i).copyme, SegmentGroup))
+            Me.ExternalSections.Add(CType(a.ExternalSections(i).copyme, PolySection))
         Next
         For i = 0 To a.InternalSections.Count - 1
-            Me.InternalSections.Add(CType(a.InternalSections(i).copyme, SegmentGroup))
+            Me.InternalSections.Add(CType(a.InternalSections(i).copyme, PolySection))
         Next
     End Sub
     Public Function copyme()
@@ -67,10 +67,10 @@ Partial Class genericTunnelSection
             tns.Areas.Add(Me.Areas(i).copyme)
         Next
         For i = 0 To Me.ExternalSections.Count - 1
-            tns.ExternalSections.Add(CType(Me.ExternalSections(i).copyme, SegmentGroup))
+            tns.ExternalSections.Add(CType(Me.ExternalSections(i).copyme, PolySection))
         Next
         For i = 0 To Me.InternalSections.Count - 1
-            tns.InternalSections.Add(CType(Me.InternalSections(i).copyme, SegmentGroup))
+            tns.InternalSections.Add(CType(Me.InternalSections(i).copyme, PolySection))
         Next
         Return tns
     End Function
@@ -147,11 +147,11 @@ Partial Class genericTunnelSection
                     ss.ReadFromXML(x.ChildNodes)
                     Areas.Add(ss)
                 Case "liningSegment"
-                    Dim ss As New SegmentGroup
+                    Dim ss As New PolySection
                     ss.ReadFromXML(x.ChildNodes)
                     ExternalSections.Add(ss)
                 Case "liningSegmentinternal"
-                    Dim ss As New SegmentGroup
+                    Dim ss As New PolySection
                     ss.ReadFromXML(x.ChildNodes)
                     InternalSections.Add(ss)
             End Select
@@ -201,31 +201,31 @@ Partial Class genericTunnelSection
     Sub subdivideSegments()
 
         ExternalSections.Clear()
-        Dim s As New SegmentGroup
+        Dim s As New PolySection
         For i = 0 To ExternalSegment.Nodes.Count - 1
             s.Segment.Nodes.Add(ExternalSegment.Nodes(i))
             If ExternalSegment.Nodes(i).IntersectNode = True And s.Segment.Nodes.Count > 1 Then
-                ExternalSections.Add(CType(s.copyme, SegmentGroup))
+                ExternalSections.Add(CType(s.copyme, PolySection))
                 s.Segment = New MeshPolySegment
                 s.Segment.Nodes.Add(ExternalSegment.Nodes(i))
             End If
         Next
         If s.Segment.Nodes.Count > 1 Then
-            ExternalSections.Add(CType(s.copyme, SegmentGroup))
+            ExternalSections.Add(CType(s.copyme, PolySection))
         End If
         InternalSections.Clear()
         For j = 0 To segments.Count - 1
-            s = New SegmentGroup
+            s = New PolySection
             For i = 0 To segments(j).Nodes.Count - 1
                 s.Segment.Nodes.Add(segments(j).Nodes(i))
                 If segments(j).Nodes(i).IntersectNode = True And s.Segment.Nodes.Count > 1 Then
-                    InternalSections.Add(CType(s.copyme, SegmentGroup))
+                    InternalSections.Add(CType(s.copyme, PolySection))
                     s.Segment = New MeshPolySegment
                     s.Segment.Nodes.Add(segments(j).Nodes(i))
                 End If
             Next
             If s.Segment.Nodes.Count > 1 Then
-                InternalSections.Add(CType(s.copyme, SegmentGroup))
+                InternalSections.Add(CType(s.copyme, PolySection))
             End If
         Next
     End Sub

@@ -181,7 +181,7 @@ Partial Module ModMain
         ' In custom-line mode a boring is rebuilt at X from the first layer line, using the global
         ' Project3D, and MyB is not used.
         If UseCustomLines Then
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, Project3D)
             Return SVE_BASE(MyN, X, Y, ELW, u, MyST, My_BX, AddWaterAboveY, MyU, MySoils, DS, IncludeFieldSurchargesB)
         Else
@@ -211,7 +211,7 @@ Partial Module ModMain
                         ByRef P3 As Project3D_Deep) As Double
 
         If UseCustomLines Then
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             Return SVE_BASE(MyN, X, Y, ELW, u, MyST, My_BX, AddWaterAboveY, MyU, MySoils, DS, False)
         Else
@@ -241,7 +241,7 @@ Partial Module ModMain
                          ByRef P3 As Project3D_Deep) As Double
 
         If UseCustomLineMode Then
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             Try
                 Return SVE_BASE(MyN, X, Y, ELW, u, DS.Stages(MyN), My_BX, AddWaterAboveY, MyU, MySoils, DS, IncludeFieldSurchargesB)
@@ -472,7 +472,7 @@ Partial Module ModMain
         If Not UseCustomLineMode Then
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, DS, MyB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, DS, My_BX, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB)
         End If
@@ -520,7 +520,7 @@ Partial Module ModMain
         If Not UseCustomLineMode Then
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, MyST, MyB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, DS.SuProfileTags)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, MyST, My_BX, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, DS.SuProfileTags)
         End If
@@ -572,7 +572,7 @@ Partial Module ModMain
         If Not UseCustomLineMode Then
             tempID = soilIDAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, Project3D.Soils, Project3D)
             tempID = soilIDAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
         End If
@@ -603,7 +603,7 @@ Partial Module ModMain
         If Not UseCustomLineMode Then
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, Project3D.Soils, Project3D)
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
         End If
@@ -626,7 +626,7 @@ Partial Module ModMain
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
             If tempLayerIndex >= 0 Then tempOCR = MyB.OCR(tempLayerIndex)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, Project3D.Soils, Project3D)
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
             If tempLayerIndex >= 0 Then tempOCR = My_BX.OCR(tempLayerIndex)

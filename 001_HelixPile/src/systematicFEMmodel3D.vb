@@ -136,7 +136,7 @@ Public Class systematicFEMmodel3D
             F.GetPositiveLoadingDirections(iST1, DS, POS_DIRZ, POS_DIRX, POS_DIRY)
 
 
-            Dim Tempusercode As New General_SoilCode
+            Dim Tempusercode As New SoilCodeDefaults.SoilCodeSet
             Reset_SoilCode(Tempusercode)
             DS.Return_TempUserCode(iST1, DS.Return_UserCodeIndex, Tempusercode)
             ' The load factor is the larger of the live and permanent factors. With AASHTO
@@ -341,7 +341,7 @@ Public Class systematicFEMmodel3D
     End Sub
     Friend Sub PassSideWallLoadsToPileCapGroup(ByRef F As Footing, ByRef iST1 As Integer, ByRef DS As DesignSection, ByRef P As FEpilegroup3D, ByRef OptAddUpliftWave As Boolean)
 
-        Dim LL As List(Of MOD_LineLoading.LinearLoad) = MOD_DeepCalculator.DeepCalculatorSimple.GeneratePerimeterWallLineLoadsFootings(F, DS, True, OptAddUpliftWave)
+        Dim LL As List(Of LinearLoadModule.LinearLoad) = MOD_DeepCalculator.DeepCalculatorSimple.GeneratePerimeterWallLineLoadsFootings(F, DS, True, OptAddUpliftWave)
 
         If LL.Count = 0 Then Exit Sub
         For ii = 0 To LL.Count - 1
