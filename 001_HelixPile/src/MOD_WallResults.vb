@@ -399,11 +399,11 @@ Module MOD_WallResults
         Public q_overtop() As Double
         Public overTopEQ() As Integer
         Public MSE_HasLines As New List(Of Integer)
-        Public MSE_BackLine As New List(Of MOD_RT_Line.RT_Line)
-        Public MSE_BaseLine As New List(Of MOD_RT_Line.RT_Line)
+        Public MSE_BackLine As New List(Of SectionGeometry.RtLine)
+        Public MSE_BaseLine As New List(Of SectionGeometry.RtLine)
         Public MSE_HasLinesBearing As New List(Of Integer)
-        Public MSE_BackLine_Bearing As New List(Of MOD_RT_Line.RT_Line)
-        Public MSE_BaseLine_Bearing As New List(Of MOD_RT_Line.RT_Line)
+        Public MSE_BackLine_Bearing As New List(Of SectionGeometry.RtLine)
+        Public MSE_BaseLine_Bearing As New List(Of SectionGeometry.RtLine)
         Public SmoothingBoolean As Boolean = Nothing
         Public RES As New WallBeamResults
 

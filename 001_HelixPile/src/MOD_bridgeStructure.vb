@@ -1,13 +1,13 @@
 Module MOD_bridgeStructure
 
 
-    Sub LoadBridgeonForm(ByRef form As FRM_bridgeStructure, ByRef model As BridgeModel)
+    Sub LoadBridgeonForm(ByRef form As BridgeEditorForm, ByRef model As BridgeModel)
         loadBridgeGeoOnForm(form, model)
         loadBridgeSpansOnForm(form, model)
         loadBridgePiersOnForm(form, model)
         loadBridgeAbutmentsOnForm(form, model)
     End Sub
-    Sub loadBridgeGeoOnForm(ByRef form As FRM_bridgeStructure, ByRef model As BridgeModel)
+    Sub loadBridgeGeoOnForm(ByRef form As BridgeEditorForm, ByRef model As BridgeModel)
         form.lengthdeck.Text = model.Deck.DeckPlanGeometry.Length
         ' Adding 1e-7 keeps the division defined, and a radius of 500 gives 0.002. A zero radius
         ' would show 10,000,000, so the next line shows 0 instead.
@@ -26,7 +26,7 @@ Module MOD_bridgeStructure
             form.DGV_pierlocations.Rows(i).Cells(1).Value = model.Deck.spans(i).Lf
         Next
     End Sub
-    Sub loadBridgeSpansOnForm(ByRef form As FRM_bridgeStructure, ByRef model As BridgeModel)
+    Sub loadBridgeSpansOnForm(ByRef form As BridgeEditorForm, ByRef model As BridgeModel)
         form.DGV_spans.Rows.Clear()
         For i = 0 To model.Deck.spans.Count - 1
             form.DGV_spans.Rows.Add()
@@ -34,7 +34,7 @@ Module MOD_bridgeStructure
             form.DGV_spans.Rows(i).Cells(1).Value = "edit"
         Next
     End Sub
-    Sub loadBridgePiersOnForm(ByRef form As FRM_bridgeStructure, ByRef model As BridgeModel)
+    Sub loadBridgePiersOnForm(ByRef form As BridgeEditorForm, ByRef model As BridgeModel)
         form.DGV_piers.Rows.Clear()
         For i = 0 To model.pierComponents.Count - 1
             form.DGV_piers.Rows.Add()
@@ -42,10 +42,10 @@ Module MOD_bridgeStructure
             form.DGV_piers.Rows(i).Cells(1).Value = "edit"
         Next
     End Sub
-    Sub loadBridgeAbutmentsOnForm(ByRef form As FRM_bridgeStructure, ByRef model As BridgeModel)
+    Sub loadBridgeAbutmentsOnForm(ByRef form As BridgeEditorForm, ByRef model As BridgeModel)
 
     End Sub
-    Sub loadBridgeGeoOnModel(ByRef form As FRM_bridgeStructure, ByRef model As BridgeModel)
+    Sub loadBridgeGeoOnModel(ByRef form As BridgeEditorForm, ByRef model As BridgeModel)
         Dim pierloc = New List(Of Double)
         For i = 0 To form.DGV_pierlocations.Rows.Count - 1
             pierloc.Add(form.DGV_pierlocations.Rows(i).Cells(1).Value)

@@ -134,7 +134,7 @@ Partial Module ModMain
     Public RebarSteel() As MaterialRoutines.Material
     Public Timber() As MaterialRoutines.Material
     Public UserMat() As MaterialRoutines.Material
-    Public CurrentLanguage As Lang.Language
+    Public CurrentLanguage As FormLocalizer.LanguageRegistry.LanguageInfo
     Public nDesignSection As Integer
     Public OptionSetActualScale As Boolean
     Public OptionSetCustomResultScale As Boolean
