@@ -30,7 +30,7 @@ Public Class FEgenericBeam3D
     Public beamNodes As New List(Of FEnode3D)
     Public AdditionalConnectionNodes As New List(Of FEnode3D)
     Public beamElements As New List(Of FEbeamEuler3D)
-    Public axialElements As New List(Of FEtruss3D)
+    Public axialElements As New List(Of FEcable3D)
     Public WallSegmentTag As String = ""
     Public GraphicsSection As Graphics3DbeamSection
     Dim GraphicsBody As GraphicsObjectInt
@@ -223,7 +223,7 @@ Public Class FEgenericBeam3D
                 EleId = EleId + 1
             Next
             For i As Integer = 0 To beamNodes.Count - 2
-                axialElements.Add(New FEtruss3D(EleId + 1, beamNodes(i), beamNodes(i + 1),
+                axialElements.Add(New FEcable3D(EleId + 1, beamNodes(i), beamNodes(i + 1),
                          A, E))
                 EleId = EleId + 1
             Next

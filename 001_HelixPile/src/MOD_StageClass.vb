@@ -312,7 +312,7 @@ Module MOD_StageClass
         Public FS_PILE_BEARING As Double
         Public PileSTRcode As Integer
         Public MyXML As FormulaFormatting.FractionBuilder = New FormulaFormatting.FractionBuilder
-        Public GeoTextileFS As MOD_Geogrids.GeotextileDesignFactors = New MOD_Geogrids.GeotextileDesignFactors 'holds the factors of safety for goetextile reinforcing in supported wall
+        Public GeoTextileFS As ReinforcementLists.RFactorModel = New ReinforcementLists.RFactorModel 'holds the factors of safety for goetextile reinforcing in supported wall
 
         Public UPRESSL As New CustomPressureEnvelope
         Public UPRESSR As New CustomPressureEnvelope
