@@ -30,7 +30,7 @@ Public Class FEfoundationslab3D
     Public MeshLc As Double = 10
     'results
     Public graphicObject3D As New GraphicsObjectInt 'visualisation
-    Public PileCapResults As New DeformationPlotHelpers.DeformationPlot
+    Public PileCapResults As New PileCapResults3D
     Friend Sub New(ByVal perimeter As List(Of MeshNode3D),
                    ByRef DS As DesignSection,
                    ByRef xc As Double,

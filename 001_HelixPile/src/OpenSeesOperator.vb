@@ -641,7 +641,7 @@ Module OpenSeesOperator
 
         End If
     End Sub
-    Sub getPushoverFYpilegroup(url As String, ByRef PY As DeformationPlotHelpers.DeformationPlot, Optional dir As Integer = 0)
+    Sub getPushoverFYpilegroup(url As String, ByRef PY As PileCapResults3D, Optional dir As Integer = 0)
 
         Dim filename As String = url & "PushoverOut.out"
         If My.Computer.FileSystem.FileExists(filename) = True Then
