@@ -10,7 +10,7 @@ Partial Friend Module ReportModule
 
             Try
 
-                Dim r As New ReportBuilder2
+                Dim r As New Reports.XtraReportBuilder
                 If Not p.IsActive(j) Then Throw New Exception
                 Dim xmls As New FormulaFormatting.FractionBuilder
                 With r.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextDecoder.Decode("", 62379) & StageName, TitleFont)
@@ -45,7 +45,7 @@ Partial Friend Module ReportModule
         End Function
 
         Public Shared Function InsertXMLresults(ByRef p As FormulaFormatting.FractionBuilder) As DevExpress.XtraReports.UI.XtraReport
-            Dim report As New ReportBuilder2
+            Dim report As New Reports.XtraReportBuilder
 
             Try
 
@@ -75,7 +75,7 @@ Partial Friend Module ReportModule
             Try
 
 
-                Dim r As New ReportBuilder2
+                Dim r As New Reports.XtraReportBuilder
 
                 Dim p As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(i)
 
@@ -148,7 +148,7 @@ Partial Friend Module ReportModule
 
         Public Shared Function basicsAndUnits() As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim report As New ReportBuilder2
+                Dim report As New Reports.XtraReportBuilder
                 With report.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextBlocks.getBlock("Units", TextDecoder.Decode("", 57420)), TitleFont)
                     .Borders = CType(BinaryResources.GetInt(19), BorderSide)
                     .BorderWidth = BinaryResources.GetFloat(2)
@@ -176,7 +176,7 @@ Partial Friend Module ReportModule
 
         Public Shared Function codes() As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim report As New ReportBuilder2
+                Dim report As New Reports.XtraReportBuilder
                 With report.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextBlocks.getBlock("References", "eocode1"), TitleFont)
                     .Borders = CType(BinaryResources.GetInt(19), BorderSide)
                     .BorderWidth = BinaryResources.GetFloat(2)
@@ -191,7 +191,7 @@ Partial Friend Module ReportModule
 
         Public Shared Function scope() As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim report As New ReportBuilder2
+                Dim report As New Reports.XtraReportBuilder
                 With report.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextBlocks.getBlock("Scope", TextDecoder.Decode("", 61941)), TitleFont)
                     .Borders = CType(BinaryResources.GetInt(19), BorderSide)
                     .BorderWidth = BinaryResources.GetFloat(2)
@@ -206,7 +206,7 @@ Partial Friend Module ReportModule
 
         Public Shared Function references() As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim report As New ReportBuilder2
+                Dim report As New Reports.XtraReportBuilder
                 With report.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextBlocks.getBlock("Lit", TextDecoder.Decode("", 57853)), TitleFont)
                     .Borders = CType(BinaryResources.GetInt(19), BorderSide)
                     .BorderWidth = BinaryResources.GetFloat(2)
@@ -222,7 +222,7 @@ Partial Friend Module ReportModule
 
         Public Shared Function generalAssumptions() As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim report As New ReportBuilder2
+                Dim report As New Reports.XtraReportBuilder
                 report.addPageBreak()
                 With report.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextBlocks.getBlock("GeneralAssumptions", TextDecoder.Decode("", 62329)), TitleFont)
                     .Borders = CType(BinaryResources.GetInt(19), BorderSide)
@@ -239,7 +239,7 @@ Partial Friend Module ReportModule
 
         Public Shared Function designParameters() As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim report As New ReportBuilder2
+                Dim report As New Reports.XtraReportBuilder
                 With report.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextBlocks.getBlock("DesignParameters", TextDecoder.Decode("", 60254)), TitleFont)
                     .Borders = CType(BinaryResources.GetInt(19), BorderSide)
                     .BorderWidth = BinaryResources.GetFloat(2)

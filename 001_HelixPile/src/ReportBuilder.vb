@@ -14,7 +14,7 @@ Partial Module ReportModule
 
             Dim doAnalysis As Boolean
 
-            Dim RepBuilder As New ReportBuilder2
+            Dim RepBuilder As New Reports.XtraReportBuilder
 
             Try
                 Dim excavation_stages = CountryLookup.DesignSections(cur_sect)
@@ -167,7 +167,7 @@ Partial Module ReportModule
             Dim col_w() As Integer
             Dim data_string(,) As String
 
-            Dim RepBuilder As New ReportBuilder2
+            Dim RepBuilder As New Reports.XtraReportBuilder
 
             Try
                 RepBuilder.addPageBreak()
@@ -219,7 +219,7 @@ Partial Module ReportModule
 
         Shared Function stageSketchesFailureModes(ByRef cur_sect As Integer, ByRef pile_num As Integer) As DevExpress.XtraReports.UI.XtraReport
 
-            Dim RepBuilder As New ReportBuilder2
+            Dim RepBuilder As New Reports.XtraReportBuilder
 
             Try
                 Dim excavation_stages = CountryLookup.DesignSections(cur_sect)
@@ -422,7 +422,7 @@ Partial Module ReportModule
 
         Shared Function stageSketchesLateralAnalysisResultsFull(ByRef cur_sect As Integer, ByRef pile_num As Integer) As DevExpress.XtraReports.UI.XtraReport
 
-            Dim rb As New ReportBuilder2
+            Dim rb As New Reports.XtraReportBuilder
             Try
 
                 With rb

@@ -8,11 +8,11 @@ Partial Friend Module ReportModule
 
         Public Shared Function soilLayersForHelicals() As XtraReport
             Dim report As XtraReport
-            Dim builder As ReportBuilder2
+            Dim builder As Reports.XtraReportBuilder
             Dim lastSoil As Integer
             Dim usedSoils() As Integer = Nothing
             Try
-                builder = New ReportBuilder2()
+                builder = New Reports.XtraReportBuilder()
                 lastSoil = CountryLookup.Project3D.Soils.Count - BinaryResources.GetInt(0)
                 builder.addSpace(BinaryResources.GetInt(15))
                 Dim lateralAnalysis As Boolean

@@ -3,7 +3,7 @@ Partial Friend Module ReportModule
     Partial Public Class ReportBuilder
 
         Public Shared Function tiebacks() As DevExpress.XtraReports.UI.XtraReport
-            Dim creator As New ReportBuilder2
+            Dim creator As New Reports.XtraReportBuilder
             Try
                 Dim upperBound As Integer
                 upperBound = CountryLookup.Project3D.bk.GetUpperBound(BinaryResources.GetInt(1))

@@ -6,7 +6,7 @@ Partial Module ReportModule
 
 
         Public Shared Function Helicals() As DevExpress.XtraReports.UI.XtraReport
-            Dim report As New ReportBuilder2
+            Dim report As New Reports.XtraReportBuilder
             Dim anchorCount As Integer
             Dim usedIndices() As Integer = Nothing
 
@@ -207,7 +207,7 @@ Partial Module ReportModule
 
             End If
 
-            Dim aReporter As New ReportBuilder2
+            Dim aReporter As New Reports.XtraReportBuilder
 
 
             For aI As Integer = BinaryResources.GetInt(1) To aSection.Sections.Count - BinaryResources.GetInt(0)

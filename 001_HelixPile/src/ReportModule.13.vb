@@ -2,7 +2,7 @@ Partial Module ReportModule
     Partial Public Class ReportBuilder
 
         Public Shared Function GenerateFinConfgig(ByRef FinFig As PileFinModule.PileFinConfiguration, ByRef LP As ProjectInfoHelper.ProjectInfo2) As DevExpress.XtraReports.UI.XtraReport
-            Dim _doc As New ReportBuilder2
+            Dim _doc As New Reports.XtraReportBuilder
             Try
                 _doc.addText(0, "개발 제원:" & FinFig.NAME, BodyFont)
                 _doc.addText(0, "깊이:" & Math.Round(FinFig.WebThickness, LP.Alignment) & LP.Finish, BodyFont)
@@ -23,7 +23,7 @@ Partial Module ReportModule
             End Try
         End Function
 
-        Public Shared Sub AddDetaileSectionEnvelopeToReport(ByRef _doc As ReportBuilder2, ByRef Env As SectionAnalysis.SectionState, Optional Title As String = "")
+        Public Shared Sub AddDetaileSectionEnvelopeToReport(ByRef _doc As Reports.XtraReportBuilder, ByRef Env As SectionAnalysis.SectionState, Optional Title As String = "")
             Dim CORR3 As New correlationControl.CorrelationValuePicker
 
             CORR3.GraphControl.GraphPane.Border.IsVisible = False
@@ -54,7 +54,7 @@ Partial Module ReportModule
         End Sub
 
         Public Shared Function Helicals(ByVal _fin As CodeTables.HelicalAnchor) As DevExpress.XtraReports.UI.XtraReport
-            Dim _doc As New ReportBuilder2
+            Dim _doc As New Reports.XtraReportBuilder
             Try
                 Dim psize As Integer = 0
 

@@ -14,7 +14,7 @@ Partial Module ReportModule
                                              ) As XtraReport
 
 
-            Dim rep As New ReportBuilder2
+            Dim rep As New Reports.XtraReportBuilder
             Dim colWidth() As Integer = Nothing
             Dim tableText(,) As String = Nothing
 
@@ -158,7 +158,7 @@ Partial Module ReportModule
         End Function
         Public Shared Function stageSketches(ByRef itemNo As Integer) As XtraReport
 
-            Dim rep As New ReportBuilder2
+            Dim rep As New Reports.XtraReportBuilder
 
             Try
 
@@ -302,7 +302,7 @@ Partial Module ReportModule
 
         Public Shared Function stageSketchesWithDepthAnalysis(ByRef itemNo As Integer) As XtraReport
 
-            Dim rep As New ReportBuilder2
+            Dim rep As New Reports.XtraReportBuilder
 
             Try
 

@@ -4,7 +4,7 @@ Partial Module ReportModule
 
         Public Shared Function stageSketchesLateralAnalysisResults(ByRef sectionIndex As Integer, ByRef pileIndex As Integer, Optional stageSketchType As Integer = 0) As DevExpress.XtraReports.UI.XtraReport
 
-            Dim thisReport As New ReportBuilder2
+            Dim thisReport As New Reports.XtraReportBuilder
 
             Try
                 Dim csect = CountryLookup.DesignSections(sectionIndex)
@@ -251,7 +251,7 @@ Partial Module ReportModule
 
         Public Shared Function stagePlateResults(ByRef sectionIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
 
-            Dim thisReport As New ReportBuilder2
+            Dim thisReport As New Reports.XtraReportBuilder
 
             Try
                 thisReport.addPageBreak()
@@ -337,7 +337,7 @@ Partial Module ReportModule
         End Function
         Public Shared Function stagePlateResults(ByRef sectionIndex As Integer, ByRef stageIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
 
-            Dim thisReport As New ReportBuilder2
+            Dim thisReport As New Reports.XtraReportBuilder
 
             Try
                 thisReport.addPageBreak()

@@ -6,7 +6,7 @@ Partial Module ReportModule
     Partial Public Class ReportBuilder
 
         Public Shared Function LoadGroupData(ByRef section As SummaryTableBuilder.DesignSection, reportIndex As Integer, ByRef anchorIndex As Integer) As XtraReport
-            Dim r As New ReportBuilder2
+            Dim r As New Reports.XtraReportBuilder
             Try
                 r.addPageBreak()
                 Dim titleLabel As XRLabel = r.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextDecoder.Decode("", 62033), TitleFont)
@@ -108,7 +108,7 @@ Partial Module ReportModule
                 Dim section As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(sectionIndex)
                 Dim lst As List(Of CylinderDrawings.PileRenderer) = CountryLookup.DesignSections(sectionIndex).Anchors3
                 If lst Is Nothing = False Then
-                    Dim r As New ReportBuilder2
+                    Dim r As New Reports.XtraReportBuilder
                     r.addPageBreak()
                     Dim titleLabel As XRLabel = r.addLine(BinaryResources.GetInt(70), TextBlocks.getBlock(TextDecoder.Decode("", 60548), TextDecoder.Decode("", 58800)), TitleFont)
                     titleLabel.Borders = BorderSide.Bottom
@@ -193,7 +193,7 @@ Partial Module ReportModule
 
         Private Shared Function reaction(ByRef pile As CylinderDrawings.PileRenderer, number As Integer) As XtraReport
             Try
-                Dim r As New ReportBuilder2
+                Dim r As New Reports.XtraReportBuilder
                 Dim siz(1) As Integer
                 siz(0) = BinaryResources.GetInt(45)
                 siz(1) = BinaryResources.GetInt(45)

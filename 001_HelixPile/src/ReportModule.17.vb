@@ -12,7 +12,7 @@ Partial Module ReportModule
                 CountryLookup.DesignSections(sectionIndex)
                 Dim piles = CountryLookup.DesignSections(sectionIndex).Anchors3
                 If piles Is Nothing = False Then
-                    Dim pLine As New ReportBuilder2
+                    Dim pLine As New Reports.XtraReportBuilder
                     Dim titleLabel As DevExpress.XtraReports.UI.XRLabel = pLine.addLine(BinaryResources.GetInt(70), TextBlocks.getBlock(TextDecoder.Decode("", 60396), TextDecoder.Decode("", 61991)), TitleFont)
                     titleLabel.Borders = CType(BinaryResources.GetInt(19), DevExpress.XtraPrinting.BorderSide)
                     titleLabel.BorderWidth = BinaryResources.GetFloat(2)
@@ -36,7 +36,7 @@ Partial Module ReportModule
         Private Shared Function stressCheck(ByRef pileData As CylinderDrawings.PileRenderer, pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
 
-                Dim sp As New ReportBuilder2
+                Dim sp As New Reports.XtraReportBuilder
                 sp.addLine(BinaryResources.GetInt(27), SelectConfigTextByIndex(BinaryResources.GetInt(1593)) & pileNumber, SectionFont)
 
                 Dim columnWidths As Integer() = New Integer(BinaryResources.GetInt(15) - 1) {}
@@ -77,7 +77,7 @@ Partial Module ReportModule
                 CountryLookup.DesignSections(sectionIndex)
                 Dim piles = CountryLookup.DesignSections(sectionIndex).Anchors3
                 If piles Is Nothing = False Then
-                    Dim pLine As New ReportBuilder2
+                    Dim pLine As New Reports.XtraReportBuilder
                     Dim titleLabel As DevExpress.XtraReports.UI.XRLabel = pLine.addLine(BinaryResources.GetInt(70), SelectConfigTextByIndex(BinaryResources.GetInt(372)), TitleFont)
                     titleLabel.Borders = CType(BinaryResources.GetInt(19), DevExpress.XtraPrinting.BorderSide)
                     titleLabel.BorderWidth = BinaryResources.GetFloat(2)
@@ -102,7 +102,7 @@ Partial Module ReportModule
         Private Shared Function capacity(ByRef pileData As CylinderDrawings.PileRenderer, pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
 
-                Dim sp As New ReportBuilder2
+                Dim sp As New Reports.XtraReportBuilder
 
                 Dim columnWidths As Integer() = New Integer(BinaryResources.GetInt(16) - 1) {}
                 columnWidths(BinaryResources.GetInt(1)) = BinaryResources.GetInt(364)
@@ -152,7 +152,7 @@ Partial Module ReportModule
                 CountryLookup.DesignSections(sectionIndex)
                 Dim piles = CountryLookup.DesignSections(sectionIndex).Anchors3
                 If piles Is Nothing = False Then
-                    Dim pLine As New ReportBuilder2()
+                    Dim pLine As New Reports.XtraReportBuilder()
                     Dim titleLabel As DevExpress.XtraReports.UI.XRLabel = pLine.addLine(BinaryResources.GetInt(70), SelectConfigTextByIndex(BinaryResources.GetInt(1575)), TitleFont)
                     titleLabel.Borders = CType(BinaryResources.GetInt(19), DevExpress.XtraPrinting.BorderSide)
                     titleLabel.BorderWidth = BinaryResources.GetFloat(2)
@@ -182,7 +182,7 @@ Partial Module ReportModule
         Public Shared Function InsertPYresponse(ByRef DF As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
                 If DF.Anchors3 Is Nothing = False Then
-                    Dim pLine = New ReportBuilder2
+                    Dim pLine = New Reports.XtraReportBuilder
 
                     pLine.addPageBreak()
 
@@ -207,7 +207,7 @@ Partial Module ReportModule
                     If DF.Stages(intStageIndex).d.PerformSettlementAnalysis Then hasSettlement = (BinaryResources.GetInt(0) And &HFF) <> 0
                 Next
                 If hasSettlement = False Then Throw New Exception
-                Dim Pline As New ReportBuilder2
+                Dim Pline As New Reports.XtraReportBuilder
                 Pline.addLine(BinaryResources.GetInt(27), TextDecoder.Decode("", 61443) & DF.Name, SectionFont)
 
                 Dim columnWidths As Integer()
@@ -232,7 +232,7 @@ Partial Module ReportModule
         Private Shared Function InsertPYresponse(ByRef pileData As CylinderDrawings.PileRenderer, pileNumber As Integer, ByRef DF As SummaryTableBuilder.DesignSection, intStageIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
                 If DF.Stages(intStageIndex).d.PerformSettlementAnalysis = False Then Throw New Exception
-                Dim Pline As New ReportBuilder2
+                Dim Pline As New Reports.XtraReportBuilder
                 Pline.addLine(BinaryResources.GetInt(27), TextDecoder.Decode("", 63314) & DF.Stages(intStageIndex).Name, SectionFont)
 
                 Dim table(,) As String
@@ -287,7 +287,7 @@ Partial Module ReportModule
 
         Public Shared Function InstallationTorqueTable(ByRef pileData As CylinderDrawings.PileRenderer, pileNumber As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim report As New ReportBuilder2
+                Dim report As New Reports.XtraReportBuilder
                 If pileData.Results.bt = False Then Throw New Exception
                 report.addLine(BinaryResources.GetInt(27), SelectConfigTextByIndex(BinaryResources.GetInt(1593)) & pileNumber, SectionFont)
                 Dim table(,) As String
@@ -310,7 +310,7 @@ Partial Module ReportModule
         Public Shared Function InsertPileStageEquationsCritical(ByRef DF As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Dim pileData As CylinderDrawings.PileRenderer = Nothing
             Try
-                Dim pLine = New ReportBuilder2
+                Dim pLine = New Reports.XtraReportBuilder
 
                 If DF.DeepFNDanalysisMode = SummaryTableBuilder.DesignSection.DeepFNDanalysisModedEnum.DeepFNDresultOnly Then
 
@@ -335,7 +335,7 @@ Partial Module ReportModule
 
         Public Shared Function InsertPileStageEquations(ByRef pileData As CylinderDrawings.PileRenderer, title As String) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim pline = New ReportBuilder2
+                Dim pline = New Reports.XtraReportBuilder
                 For Stage As Integer = BinaryResources.GetInt(1) To pileData.Nstages Step BinaryResources.GetInt(0)
                     If pileData.IsActive(Stage) Then
                         pline.addSubreport(BinaryResources.GetInt(1), InsertPileStageEquations(pileData, title, Stage))

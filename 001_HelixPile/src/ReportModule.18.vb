@@ -7,7 +7,7 @@ Partial Module ReportModule
 
             Try
 
-                Dim Rd As New ReportBuilder2
+                Dim Rd As New Reports.XtraReportBuilder
                 Dim titleLabel As DevExpress.XtraReports.UI.XRLabel = Rd.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextBlocks.getBlock("لیست محاسبه ضرایب طراحی لرزه ای", "seismicDesignCoefficients"), TitleFont)
                 titleLabel.Borders = CType(BinaryResources.GetInt(19), DevExpress.XtraPrinting.BorderSide)
                 titleLabel.BorderWidth = BinaryResources.GetFloat(2)
@@ -218,7 +218,7 @@ Partial Module ReportModule
         Public Shared Function lineLoads(ByVal sectionIndex As Integer) As DevExpress.XtraReports.UI.XtraReport
 
             Try
-                Dim Rd As New ReportBuilder2
+                Dim Rd As New Reports.XtraReportBuilder
                 Dim s = CountryLookup.DesignSections(sectionIndex)
                 Dim loads As List(Of Global.HelixPile.LineLoads.LineLoad) = s.LineLoads
 

@@ -128,7 +128,7 @@ Partial Module ReportModule
 
                 Dim ls As List(Of SurchargeCalculations.Surcharge) = CountryLookup.DesignSections(sectionIndex).Surcharges
 
-                Dim rr As New ReportBuilder2
+                Dim rr As New Reports.XtraReportBuilder
 
                 With rr.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), TextBlocks.getBlock(TextDecoder.Decode("Surcharges", 62109), TextDecoder.Decode("Add_Edit", 58609)), TitleFont)
                     .Borders = BinaryResources.GetInt(19)
@@ -161,7 +161,7 @@ Partial Module ReportModule
 
                 If renderer Is Nothing Then Return Nothing
 
-                Dim rr As New ReportBuilder2
+                Dim rr As New Reports.XtraReportBuilder
                 rr.addLine(BinaryResources.GetInt(70), SelectConfigTextByIndex(BinaryResources.GetInt(372)), TitleFont).Borders = BinaryResources.GetInt(19)
                 rr.Item(0).BorderWidth = BinaryResources.GetFloat(2)
                 rr.Item(0).Width = BinaryResources.GetInt(340)
@@ -184,7 +184,7 @@ Partial Module ReportModule
         Public Shared Function StressPointsAlongPile(ByRef renderer As CylinderDrawings.PileRenderer, ByVal pileNumber As Integer, ByRef stage As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
 
-                Dim s As New ReportBuilder2
+                Dim s As New Reports.XtraReportBuilder
 
                 If Not renderer.IsActive(stage) Then Throw New Exception
 
@@ -215,7 +215,7 @@ Partial Module ReportModule
 
                 If renderer Is Nothing Then Return Nothing
 
-                Dim rr As New ReportBuilder2
+                Dim rr As New Reports.XtraReportBuilder
                 rr.addLine(BinaryResources.GetInt(70), SelectConfigTextByIndex(BinaryResources.GetInt(372)), TitleFont).Borders = BinaryResources.GetInt(19)
                 rr.Item(0).BorderWidth = BinaryResources.GetFloat(2)
                 rr.Item(0).Width = BinaryResources.GetInt(340)
@@ -238,7 +238,7 @@ Partial Module ReportModule
         Public Shared Function StressPointsAlongPileLateral(ByRef renderer As CylinderDrawings.PileRenderer, ByVal pileNumber As Integer, ByRef stage As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
 
-                Dim s As New ReportBuilder2
+                Dim s As New Reports.XtraReportBuilder
 
                 If Not renderer.IsActive(stage) Then Throw New Exception
 
@@ -269,7 +269,7 @@ Partial Module ReportModule
 
                 If renderer Is Nothing Then Return Nothing
 
-                Dim rr As New ReportBuilder2
+                Dim rr As New Reports.XtraReportBuilder
 
                 With rr.addLine(BinaryResources.GetInt(70), TextDecoder.Decode("Lateralpressure", 63306), TitleFont)
                     .Borders = BinaryResources.GetInt(19)

@@ -7,7 +7,7 @@ Partial Module ReportModule
 
         Public Shared Function StressPointsAlongPileLateralTableR(ByRef pileresults As CylinderDrawings.PileRenderer, ByVal expandnumoutput As Integer, ByRef LoadingNum As Integer, ByRef PileGroup As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
-                Dim R As New ReportBuilder2
+                Dim R As New Reports.XtraReportBuilder
                 If Not pileresults.IsActive(LoadingNum) Then Throw New Exception
                 Dim Tbl(,) As String
                 pileresults.Results.GenerateLateralAnalysisPointResultsTable(pileresults.Results.Pilesections(LoadingNum), Tbl, True, CountryLookup.Project3D.GeneralInfo, LoadingNum)
@@ -42,7 +42,7 @@ Partial Module ReportModule
                 Dim PG As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(PileGroupNum)
                 If PG.Footings.Count = 0 Then Return Nothing
 
-                Dim R As New ReportBuilder2
+                Dim R As New Reports.XtraReportBuilder
 
                 R.addPageBreak()
                 With R.addLine(70, "Pile Group " & PG.Name, TitleFont)

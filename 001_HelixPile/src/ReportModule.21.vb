@@ -13,7 +13,7 @@ Partial Module ReportModule
 
                 If mysect.Footings.Count = 0 Then Return Nothing
 
-                Dim myReport As New ReportBuilder2
+                Dim myReport As New Reports.XtraReportBuilder
                 myReport.addPageBreak()
                 With myReport.addLine(BinaryResources.GetInt(70), "Pile Group  : " & mysect.Name, TitleFont)
                     .Borders = CType(BinaryResources.GetInt(19), BorderSide)
@@ -94,7 +94,7 @@ Partial Module ReportModule
                 If mysect.Footings.Count = 0 Then Return Nothing
 
 
-                Dim myReport As New ReportBuilder2
+                Dim myReport As New Reports.XtraReportBuilder
                 myReport.addPageBreak()
                 With myReport.addLine(BinaryResources.GetInt(70), "Pile Group  : " & mysect.Name, TitleFont)
                     .Borders = CType(BinaryResources.GetInt(19), BorderSide)
@@ -211,7 +211,7 @@ Partial Module ReportModule
 
             Try
 
-                Dim myReport As New ReportBuilder2
+                Dim myReport As New Reports.XtraReportBuilder
 
                 myReport.addSubreport(BinaryResources.GetInt(1), PileGroupPileCapDXcontours(SectionInd))
                 myReport.addSubreport(BinaryResources.GetInt(1), PileGroupPileCapDYcontours(SectionInd))
@@ -229,7 +229,7 @@ Partial Module ReportModule
 
             Try
 
-                Dim myReport As New ReportBuilder2
+                Dim myReport As New Reports.XtraReportBuilder
 
                 myReport.addSubreport(BinaryResources.GetInt(1), PileGroupPileCapShearVxxcontours(SectionInd))
                 myReport.addSubreport(BinaryResources.GetInt(1), PileGroupPileCapShearVyycontours(SectionInd))
@@ -246,7 +246,7 @@ Partial Module ReportModule
 
             Try
 
-                Dim myReport As New ReportBuilder2
+                Dim myReport As New Reports.XtraReportBuilder
 
                 myReport.addSubreport(BinaryResources.GetInt(1), PileGroupPileCapMxxcontours(SectionInd))
                 myReport.addSubreport(BinaryResources.GetInt(1), PileGroupPileCapMyycontours(SectionInd))
@@ -269,7 +269,7 @@ Partial Module ReportModule
                 If mysect.Footings.Count = 0 Then Return Nothing
 
 
-                Dim myReport As New ReportBuilder2
+                Dim myReport As New Reports.XtraReportBuilder
                 myReport.addPageBreak()
 
                 With myReport.addLine(BinaryResources.GetInt(70), "Pile Group  : " & mysect.Name, TitleFont)
@@ -314,7 +314,7 @@ Partial Module ReportModule
                 If mysect.Footings.Count = 0 Then Return Nothing
 
 
-                Dim myReport As New ReportBuilder2
+                Dim myReport As New Reports.XtraReportBuilder
                 myReport.addPageBreak()
 
                 With myReport.addLine(BinaryResources.GetInt(70), "Pile Group  : " & mysect.Name, TitleFont)
@@ -359,7 +359,7 @@ Partial Module ReportModule
                 If mysect.Footings.Count = 0 Then Return Nothing
 
 
-                Dim myReport As New ReportBuilder2
+                Dim myReport As New Reports.XtraReportBuilder
                 myReport.addPageBreak()
 
                 With myReport.addLine(BinaryResources.GetInt(70), "Pile Group  : " & mysect.Name, TitleFont)

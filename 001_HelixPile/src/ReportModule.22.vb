@@ -17,7 +17,7 @@ Partial Friend Module ReportModule
 
                 Dim pfs As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(mystageID)
                 If pfs.Footings.Count = 0 Then Return Nothing
-                Dim myreport As New ReportBuilder2
+                Dim myreport As New Reports.XtraReportBuilder
                 myreport.addPageBreak()
                 Dim titleLabel As XRLabel = myreport.addLine(BinaryResources.GetInt(70), TextDecoder.Decode("", 60842) & pfs.Name, TitleFont)
                 titleLabel.Borders = BinaryResources.GetInt(19)
@@ -55,7 +55,7 @@ Partial Friend Module ReportModule
 
                 Dim pfs As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(mystageID)
                 If pfs.Footings.Count = 0 Then Return Nothing
-                Dim myreport As New ReportBuilder2
+                Dim myreport As New Reports.XtraReportBuilder
                 myreport.addPageBreak()
                 Dim titleLabel As XRLabel = myreport.addLine(BinaryResources.GetInt(70), TextDecoder.Decode("", 60186) & pfs.Name, TitleFont)
                 titleLabel.Borders = BinaryResources.GetInt(19)
@@ -93,7 +93,7 @@ Partial Friend Module ReportModule
 
                 Dim pfs As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(mystageID)
                 If pfs.Footings.Count = 0 Then Return Nothing
-                Dim myreport As New ReportBuilder2
+                Dim myreport As New Reports.XtraReportBuilder
                 myreport.addPageBreak()
                 Dim titleLabel As XRLabel = myreport.addLine(BinaryResources.GetInt(70), TextDecoder.Decode("", 60288) & pfs.Name, TitleFont)
                 titleLabel.Borders = BinaryResources.GetInt(19)
@@ -131,7 +131,7 @@ Partial Friend Module ReportModule
 
                 Dim pfs As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(mystageID)
                 If pfs.Footings.Count = 0 Then Return Nothing
-                Dim myreport As New ReportBuilder2
+                Dim myreport As New Reports.XtraReportBuilder
                 myreport.addPageBreak()
                 Dim titleLabel As XRLabel = myreport.addLine(BinaryResources.GetInt(70), TextDecoder.Decode("", 63304) & pfs.Name, TitleFont)
                 titleLabel.Borders = BinaryResources.GetInt(19)
@@ -167,7 +167,7 @@ Partial Friend Module ReportModule
         Public Shared Function PileGroupPileIndividualStageSummary(ByRef mydesign As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
 
-                Dim myreport As New ReportBuilder2
+                Dim myreport As New Reports.XtraReportBuilder
 
 
                 If mydesign.Footings.Count = 0 Then Return Nothing
@@ -219,7 +219,7 @@ Partial Friend Module ReportModule
         Public Shared Function PileGroupPileCriticalSummary(ByRef mydesign As SummaryTableBuilder.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
 
-                Dim myreport As New ReportBuilder2
+                Dim myreport As New Reports.XtraReportBuilder
 
 
                 If mydesign.Footings.Count = 0 Then Return Nothing

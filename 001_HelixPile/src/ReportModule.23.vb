@@ -9,7 +9,7 @@ Partial Module ReportModule
             Try
                 Dim Section As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(sectionID)
                 If Section.Footings.Count = 0 Then Return Nothing
-                Dim Rep As New ReportBuilder2
+                Dim Rep As New Reports.XtraReportBuilder
                 Rep.addPageBreak()
 
 
@@ -113,7 +113,7 @@ Partial Module ReportModule
             Try
                 Dim Section As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(sectionID)
                 If Section.Footings.Count = 0 Then Return Nothing
-                Dim Rep As New ReportBuilder2
+                Dim Rep As New Reports.XtraReportBuilder
                 Rep.addPageBreak()
 
                 'SECTION NAME

@@ -220,7 +220,7 @@ Partial Module ReportModule
             Try
 
 
-                Dim t As New ReportBuilder2
+                Dim t As New Reports.XtraReportBuilder
 
                 Dim tim As DevExpress.XtraReports.UI.XRLabel
                 tim = t.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340), SelectConfigTextByIndex(BinaryResources.GetInt(68)), TitleFont)

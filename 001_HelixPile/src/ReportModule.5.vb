@@ -165,7 +165,7 @@ Partial Module ReportModule
         End Function
         Public Shared Function structuralMaterials() As sd.XtraReport
             Try
-                Dim builder As New ReportModule.ReportBuilder2
+                Dim builder As New Reports.XtraReportBuilder
                 Dim titleLabel As sd.XRLabel = builder.addLine(BinaryResources.GetInt(70), BinaryResources.GetInt(340),
                                         ReportModule.TextBlocks.getBlock(TextDecoder.Decode("", 58138), TextDecoder.Decode("", 60631)),
                                         TitleFont)

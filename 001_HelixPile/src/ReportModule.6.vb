@@ -8,7 +8,7 @@ Partial Module ReportModule
 
         Public Shared Function quickSummary(ByVal id As Integer, ByVal onlySummary As Boolean, ByVal allstages As Boolean) As XtraReport
             Try
-                Dim myReportManager As New ReportBuilder2
+                Dim myReportManager As New Reports.XtraReportBuilder
                 Dim tableData As String(,) = Nothing
                 Dim picHeightP1 As Integer
                 Dim picWidthP1 As Integer

@@ -18,7 +18,7 @@ Partial Module ReportModule
 ByVal IncludeExcavationStages As Boolean) As DevExpress.XtraReports.UI.XtraReport
 
             'Returns extended summary.
-            Dim rpt As ReportBuilder2 = New ReportBuilder2
+            Dim rpt As Reports.XtraReportBuilder = New Reports.XtraReportBuilder
 
             Try
                 Dim outTable_z As String(,)

@@ -12,7 +12,7 @@ Partial Module ReportModule
         Public Shared Function designCodes(a As Integer) As XtraReport
             Try
 
-                Dim rp As New ReportBuilder2
+                Dim rp As New Reports.XtraReportBuilder
 
                 Dim sect = CountryLookup.DesignSections(a)
                 Dim str_Table As String = ""
@@ -192,7 +192,7 @@ Partial Module ReportModule
         Public Shared Function soilTypes(a As Integer) As XtraReport
             Try
 
-                Dim rp As New ReportBuilder2
+                Dim rp As New Reports.XtraReportBuilder
                 Dim Bors = CountryLookup.Project3D.Borings
                 Dim N As Integer = Bors.Count - BinaryResources.GetInt(0)
 

@@ -6,7 +6,7 @@ Partial Module ReportModule
 
         Public Shared Function soilLayers() As XtraReport
             Try
-                Dim Page As New ReportBuilder2, nbStrato, StratoNum(), i As Integer, idStrato As Integer
+                Dim Page As New Reports.XtraReportBuilder, nbStrato, StratoNum(), i As Integer, idStrato As Integer
                 Dim StrataHeading(,) As String
                 nbStrato = CountryLookup.Project3D.Soils.Count - BinaryResources.GetInt(0)
                 With Page

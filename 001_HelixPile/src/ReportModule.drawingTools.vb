@@ -21,7 +21,7 @@ Partial Module ReportModule
 
         Public Shared Function coverPage(ByVal totalPages As Integer) As DevExpress.XtraReports.UI.XtraReport
 
-            Dim report As New ReportModule.ReportBuilder2
+            Dim report As New Reports.XtraReportBuilder
 
             Try
 
@@ -171,7 +171,7 @@ Partial Module ReportModule
                 ReportModule.TextBlocks.ReplaceVariablesOnLoad = (1 = 0)
                 ReportModule.TextBlocks.DefaultSectionId = CInt(IIf(totalPages < 1, 1, totalPages))
 
-                Dim report As New ReportModule.ReportBuilder2
+                Dim report As New Reports.XtraReportBuilder
                 With report
 
                     ' Insert text ...
@@ -210,7 +210,7 @@ Partial Module ReportModule
         Public Shared Function quickSummaryScreen(ByVal sect As Integer,
                                                   ByVal stg As Integer) As DevExpress.XtraReports.UI.XtraReport
 
-            Dim report As New ReportModule.ReportBuilder2
+            Dim report As New Reports.XtraReportBuilder
 
             Try
 
