@@ -40,7 +40,7 @@ Module MOD_DesignSection
                 Try
                     tempUserCode.PileR_AASHTO.Clear()
                     For j = 0 To SoilCodes(Me.Stages(i).SoilCode_Index).PileR_AASHTO.Count - 1
-                        tempUserCode.PileR_AASHTO.Add(New MOD_SoilCodes.Pile_ResistaceFactorsAASHTO)
+                        tempUserCode.PileR_AASHTO.Add(New SoilCodeDefaults.PileResistanceFactor)
                         SoilCodes(Stages(i).SoilCode_Index).PileR_AASHTO(j).CopyTo(tempUserCode.PileR_AASHTO(j))
                     Next
                 Catch ex As Exception
@@ -69,7 +69,7 @@ Module MOD_DesignSection
                     Dim imax0 As Integer = UserSoilCodes(SoilCodeIndex1).PileR_AASHTO.Count - 1
                     tempUserCode.PileR_AASHTO.Clear()
                     For k = 0 To imax0
-                        tempUserCode.PileR_AASHTO.Add(New MOD_SoilCodes.Pile_ResistaceFactorsAASHTO)
+                        tempUserCode.PileR_AASHTO.Add(New SoilCodeDefaults.PileResistanceFactor)
                         UserSoilCodes(SoilCodeIndex1).PileR_AASHTO(k).CopyTo(tempUserCode.PileR_AASHTO(k))
                     Next
                 Catch ex As Exception
@@ -86,7 +86,7 @@ Module MOD_DesignSection
                         ' list, or no list, leaves all factors unadjusted.
                         MOD_SoilCodes.SoilCodeCaseAdjustPHIresistances(tempUserCode.S(0), c)
                         MOD_SoilCodes.PileResistanceFactors.MultiplyListByFactors(tempUserCode.PileR, 1 / c)
-                        MOD_SoilCodes.Pile_ResistaceFactorsAASHTO.AdjustListFactors(tempUserCode.PileR_AASHTO, c)
+                        SoilCodeDefaults.PileResistanceFactor.AdjustListFactors(tempUserCode.PileR_AASHTO, c)
                     End If
                 End If
 

@@ -445,7 +445,7 @@ Partial Module MOD_Footings
                 F = Vx(MyN)
             ElseIf LoadingMode = 1 Then
                 For Each lg As LoadGroup In MyLoads
-                    For Each l As MOD_LoadGroup.BasicLoad In lg.MyLoads
+                    For Each l As Loads.BasicLoad In lg.MyLoads
                         ' A basic load counts only when active at this stage; the activity index
                         ' is clamped to the last entry of VAL.
                         If l.IsActive(Math.Min(MyN, l.VAL.Count - 1)) Then
@@ -474,7 +474,7 @@ Partial Module MOD_Footings
                 F = Vy(MyN)
             ElseIf LoadingMode = 1 Then
                 For Each lg As LoadGroup In MyLoads
-                    For Each l As MOD_LoadGroup.BasicLoad In lg.MyLoads
+                    For Each l As Loads.BasicLoad In lg.MyLoads
                         F += l.FY(MyN)
                     Next
                 Next
@@ -497,7 +497,7 @@ Partial Module MOD_Footings
                 F = P(MyN)
             ElseIf LoadingMode = 1 Then
                 For Each lg As LoadGroup In MyLoads
-                    For Each l As MOD_LoadGroup.BasicLoad In lg.MyLoads
+                    For Each l As Loads.BasicLoad In lg.MyLoads
                         ' The stage index for FZ is clamped to the last entry of VAL, so stages
                         ' past the end reuse the last value.
                         F += l.FZ(Math.Min(MyN, l.VAL.Count - 1))

@@ -428,7 +428,7 @@ Partial Module MOD_ImportFHWAdatabase
                 ' The infill height is the inner diameter: 40.64 − 2·2.5 = 35.64.
                 myConc.H = sectionDiameter - 2 * sectionThickness ' Inner diameter for concrete infill
                 ' Create steel beam position (simplified for FHWA section)
-                Dim mySTZxy As MOD_ConcreteSections.PositionedSteelBeam = Nothing
+                Dim mySTZxy As SectionModule.PositionedSteelBeam = Nothing
                 mySTZxy.BM = mySteel
                 myConc.SteelBMS = New Generic.List(Of PositionedSteelBeam)
                 myConc.SteelBMS.Add(mySTZxy)

@@ -100,7 +100,7 @@ Partial Module MOD_PileSettlementAnalysis
                     BeamLoad.Mx = tempmx * Math.Cos(BeamSteel.Rotation * Math.PI / 180)
                     BeamLoad.Myy = tempmx * Math.Sin(BeamSteel.Rotation * Math.PI / 180)
                 End If
-                Dim SteelBeamCalculator As MOD_SteelBeamCalculator.SteelBeamCalculator = New MOD_SteelBeamCalculator.SteelBeamCalculator
+                Dim SteelBeamCalculator As SteelDesignChecks.BeamChecker = New SteelDesignChecks.BeamChecker
                 ' Analyze_SteelBeamComb fills BeamCheck, which the capacity lines below read, so
                 ' it has to run first.
                 SteelBeamCalculator.Analyze_SteelBeamComb(BeamSteel, BeamLoad, BeamCheck, CommentR, SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo.UnitSystem, 0, False, MyXL, DS.ProjectInfo)

@@ -496,7 +496,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             'get interaction factor from table
 
-            Return New MOD_FootingCalculator.FootingCalculator().CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile,
+            Return New FootingPileAnalysis.PileGroupLoadCalculator().CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile,
                                                                      F.Piles,
                                                                      iPile,
                                                                      Rot,

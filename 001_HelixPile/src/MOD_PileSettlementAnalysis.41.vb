@@ -300,7 +300,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The stage only decides whether the pile is active. Every active stage gets the same
             ' factor.
-            Dim PyRed = (New MOD_FootingCalculator.FootingCalculator).CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, AngleRAD, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI)
+            Dim PyRed = (New FootingPileAnalysis.PileGroupLoadCalculator).CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, AngleRAD, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI)
 
             Return PyRed
         End Function

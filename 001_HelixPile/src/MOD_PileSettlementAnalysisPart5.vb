@@ -376,7 +376,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' The loop starts at 1 because each trapezoid spans node ii-1 to node ii. A segment is
             ' emitted only when node ii carries a wave or flow value.
             For ii As Integer = 1 To STRP.uWaveX.GetUpperBound(0)
-                Dim myTLoad As New MOD_LoadGroup.BasicLoadTrap
+                Dim myTLoad As New Loads.StagedLoad
                 myTLoad.Type = MOD_ReviewTrials.LoadTypes.Wave
                 ' The stages are reset before stage MyN is set. With IsSameAllStages False, only
                 ' MyN carries these intensities.

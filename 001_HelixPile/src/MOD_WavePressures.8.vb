@@ -33,7 +33,7 @@ Partial Module MOD_WavePressures
             End If
 
 
-            Dim ST As StageClass.Stage = DS.Stages(MyN)
+            Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
 
             'assume wave towards dike, set EL to level of current vertical wall in stage
 

@@ -669,7 +669,7 @@ Sub GetFirstCountrySettings(ByVal CountryCase As Integer, ByRef OptModifyUnits A
 
     ' -1 skips applying a code, leaving the sections' code settings as they are.
     If SoilCase >= 0 Then
-        Dim D1 As MOD_SoilCodes.GeneralCodeMode = MOD_SoilCodes.GeneralCodeModes(SoilCase)
+        Dim D1 As SoilCodeDefaults.GeneralCodeMode = MOD_SoilCodes.GeneralCodeModes(SoilCase)
         D1.PassCodeSettings(MOD_3D_Project.DesignSections, PC, MOD_SoilCodes.GeneralCodeModes(SoilCase))
     End If
 

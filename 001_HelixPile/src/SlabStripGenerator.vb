@@ -1327,7 +1327,7 @@ Module MOD_SlabStripGenerator
             '**************************************************************
             Dim CSB As ConcreteSection = GenerateConcreteSectionFromStripSeg(o, Hcap, MyI)
 
-            Dim CRS1 As New MOD_RCsolver_Calculations.RCsolver
+            Dim CRS1 As New ShearDesign.ShearCalculator
 
             CSB.Fc = Concrete(CSB.ConcMatIndex).Fc
             CSB.Fy = RebarSteel(CSB.RebarMatIndex).Fb
@@ -1351,7 +1351,7 @@ Module MOD_SlabStripGenerator
             ' positive values.
             McapBOT = Math.Abs(MbotEnv)
             McapTOP = Math.Abs(MtopEnv)
-            Dim CRS As New MOD_RCsolver_Calculations.RCsolver
+            Dim CRS As New ShearDesign.ShearCalculator
 
             Dim j As Integer
             ' ACI selects code 2 and EC2 selects 0. Any other code keeps j = 0.
@@ -2017,7 +2017,7 @@ Module MOD_SlabStripGenerator
                 Next
 
 
-                Dim cRs1 As New MOD_RCsolver_Calculations.RCsolver
+                Dim cRs1 As New ShearDesign.ShearCalculator
                 cRs1.PassConcreteCodeSettings(ConcreteCodes(DS.ConcCodeIndex), DS.ConcCodeIndex)
                 Dim HasCapDisplacementFailure As Boolean = False
 
@@ -2929,7 +2929,7 @@ Module MOD_SlabStripGenerator
             F.PunchingResults.RAT_MAX = 0.0
             If F.MaterialType = eMaterialType.Rock Then Exit Sub
             'Calculate punching zones
-            Dim a As New MOD_RCsolver_Calculations.RCsolver
+            Dim a As New ShearDesign.ShearCalculator
             Dim fc As Double = Concrete(F.ConcMatIndex).Fc
             Dim res As New FormulaFormatting.FractionBuilder
             ' For ACI codes one stress is used for all perimeters, converted by ConvEA·ConvLD².

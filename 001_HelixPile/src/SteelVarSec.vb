@@ -439,7 +439,7 @@ Class SteelVarSec
         SectionConcreteSection.HasSteelBeams = True
         SectionConcreteSection.SteelSecHasConc = HasConcrete
         SectionConcreteSection.SteelBMS.Clear()
-		Dim pos As New MOD_ConcreteSections.PositionedSteelBeam()
+		Dim pos As New SectionModule.PositionedSteelBeam()
             pos.BM = steelbeam
             SectionConcreteSection.SteelBMS.Add(pos)
     End Sub
