@@ -431,7 +431,7 @@ Friend Class ConcreteOctaSec
         Me.SectionConcreteSection.H = Me.D
         Me.SectionConcreteSection.RStop(0).C = Me.hc
         ReDim Me.SectionConcreteSection.RStop(0)
-        Me.SectionConcreteSection.RStop(0) = New ReinforcementSet
+        Me.SectionConcreteSection.RStop(0) = New SectionModule.RebarGroup
         ' Bar diameter comes from area as d = √(4A/π); for A = 3.14, d ≈ 2.0.
         Me.SectionConcreteSection.RStop(0).R.D = Math.Sqrt(4 * Me.Along / Math.PI)
         Me.SectionConcreteSection.RStop(0).R.Name = Me.nameLong

@@ -318,7 +318,7 @@ Friend Class ConcreteCirHoSec
         SectionConcreteSection.Dinside = D0
         SectionConcreteSection.RStop(0).C = hc
         ReDim SectionConcreteSection.RStop(0)
-        SectionConcreteSection.RStop(0) = New ReinforcementSet
+        SectionConcreteSection.RStop(0) = New SectionModule.RebarGroup
         SectionConcreteSection.RStop(0).R.D = Math.Sqrt(4 * Along / Math.PI)
         SectionConcreteSection.RStop(0).R.Name = nameLong
         SectionConcreteSection.RStop(0).R.Ast = Along

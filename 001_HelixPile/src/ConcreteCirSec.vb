@@ -533,7 +533,7 @@ Friend Class ConcreteCirSec
         ' RStop is resized to one set here. RSbot(0) is not allocated here and must already exist
         ' in the new ConcreteSection.
         ReDim SectionConcreteSection.RStop(0)
-        SectionConcreteSection.RStop(0) = New ReinforcementSet
+        SectionConcreteSection.RStop(0) = New SectionModule.RebarGroup
         SectionConcreteSection.RStop(0).R.D = Math.Sqrt((4 * Along) / Math.PI)
         SectionConcreteSection.RStop(0).R.Name = nameLong
         SectionConcreteSection.RStop(0).R.Ast = Along

@@ -518,7 +518,7 @@ Friend Class ConcreteRecSec
         SectionConcreteSection.Bf = Me.W
         SectionConcreteSection.Tw = Me.W
         ReDim SectionConcreteSection.RStop(0)
-        SectionConcreteSection.RStop(0) = New ReinforcementSet
+        SectionConcreteSection.RStop(0) = New SectionModule.RebarGroup
         SectionConcreteSection.RStop(0).R.D = Me.DlongTop
         SectionConcreteSection.RStop(0).R.Name = Me.NameLongTop
         ' Area from diameter, where D = 20 gives 314.16. The top and bottom sets both use hcH as
@@ -528,7 +528,7 @@ Friend Class ConcreteRecSec
         SectionConcreteSection.RStop(0).C = Me.hcH
 
         ReDim SectionConcreteSection.RSbot(0)
-        SectionConcreteSection.RSbot(0) = New ReinforcementSet
+        SectionConcreteSection.RSbot(0) = New SectionModule.RebarGroup
         SectionConcreteSection.RSbot(0).R.D = Me.DlongBottom
         SectionConcreteSection.RSbot(0).R.Name = Me.NameLongBottom
         SectionConcreteSection.RSbot(0).R.Ast = (Me.DlongBottom ^ 2) * Math.PI / 4

@@ -111,12 +111,12 @@ Module MOD_DownDrag
             End If
 
 
-            For Each p1 As DPoint In DP
+            For Each p1 As GraphDrawing2.DataPoint In DP
                 p1.X *= u.L
                 p1.Y *= u.D
             Next
             If DoRound Then
-                For Each p1 As DPoint In DP
+                For Each p1 As GraphDrawing2.DataPoint In DP
                     p1.X = Math.Round(p1.X, u.rL)
                     ' Settlements keep one more decimal than the unit's standard rounding.
                     p1.Y = Math.Round(p1.Y, u.rD + 1)

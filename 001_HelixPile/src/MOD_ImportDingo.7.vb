@@ -216,8 +216,8 @@ Partial Module MOD_ImportDingo
                         End If
                     End If
 
-                    myCPT.Samples(i) = New CPTlogPoint()
-                    myCPT.Samples(i).MyData = New CPT_RAW_DATA
+                    myCPT.Samples(i) = New CptAnalysis.SoilLayer2()
+                    myCPT.Samples(i).MyData = New CptAnalysis.CptSample
 
                     ' Map  CPT values
                     If point.QcValue.HasValue Then myCPT.Samples(i).MyData.qc = point.QcValue.Value
@@ -338,7 +338,7 @@ Partial Module MOD_ImportDingo
 
             Dim DoneCPTprocessing As Boolean = False
             If Not ShouldAutoGenerate Then
-                Dim fRM_CPT = New FRM_CPT(0)
+                Dim fRM_CPT = New FRM_CPT2(0)
                 ' Section indices are assigned only when GetvaluesB is True.
                 If fRM_CPT.GetvaluesB Then DoneCPTprocessing = True
             Else

@@ -698,7 +698,7 @@ Partial Module MOD_ImportFHWAdatabase
                 Dim cptPoints As List(Of FHWACPTPoint) = explorationGroup.OrderBy(Function(p) p.Depth).ToList()
 
                 ' GroupBy never yields an empty group, so the upper bound Count - 1 is at least 0.
-                logEntry.Samples = New CPTlogPoint(cptPoints.Count - 1) {}
+                logEntry.Samples = New CptAnalysis.SoilLayer2(cptPoints.Count - 1) {}
                 logEntry.nKT = 15.0  ' Default cone factor
 
                 Dim prevDepth As Double = 0.0
@@ -740,8 +740,8 @@ Partial Module MOD_ImportFHWAdatabase
                 End If
                 ' =====  Convert CPT Data Points to Internal Format with Unified Error Checking=====
                 For i As Integer = 0 To iMaxLastPoint
-                    logEntry.Samples(i) = New CPTlogPoint
-                    logEntry.Samples(i).MyData = New CPT_RAW_DATA
+                    logEntry.Samples(i) = New CptAnalysis.SoilLayer2
+                    logEntry.Samples(i).MyData = New CptAnalysis.CptSample
 
                     ' Basic depth conversion
                     Dim convertedDepth As Double? = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(cptPoints(i).Depth, "tbl_ExplorationCPT", "dbl_KeyDepth")

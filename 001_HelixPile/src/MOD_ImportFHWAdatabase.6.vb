@@ -240,7 +240,7 @@ Partial Module MOD_ImportFHWAdatabase
         End If
 
         If Not AutomaticGeneration Then
-            Dim frm As New FRM_CPT(0)
+            Dim frm As New FRM_CPT2(0)
             Dim values = frm.GetvaluesB
 
             Exit Sub

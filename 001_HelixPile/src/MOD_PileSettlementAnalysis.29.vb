@@ -119,7 +119,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             PassBeamCheckOptions(beamCheck, MyN, DS, RES)
             Dim MyXLhlp As New FormulaFormatting.FractionBuilder
-            Dim BC As New SteelBeamCalculator
+            Dim BC As New SteelDesignChecks.BeamChecker
             BC.Analyze_SteelBeamComb(STIF, MyBeamLoad, beamCheck, Nothing, SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo.UnitSystem, Nothing, False, MyXL, DS.ProjectInfo) 'don't need to calculate Pa for service state since resistance can not be greater than factored ultimate resistance, stresses will be smaller anyway
 
 

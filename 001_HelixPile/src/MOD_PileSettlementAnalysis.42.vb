@@ -38,7 +38,7 @@ myerror:
         ''' back through the ByRef MPL arguments.
         ''' </summary>
         Public Function CalcShearCap(ByRef NH As Object, ByRef CC As ConcreteCode, ByRef MyL As BeamLoad, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef OptIncludeAxial As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecalcMPLmpls As Boolean, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConcrete As Double, ByRef IsSLS As Boolean, ByRef UsedGFRP As Boolean)
-            Dim myRCsolver As New RCsolver
+            Dim myRCsolver As New ShearDesign.ShearCalculator
             Dim myCode As Integer = CC.Index
             Dim Code_Selected As Integer
             ' A code that is neither ACI nor EC2 leaves Code_Selected at 0.
@@ -71,7 +71,7 @@ myerror:
         ''' IsDrilledPile.
         ''' </summary>
         Public Function CalcShearCapConcreteSection(ByRef MyC As ConcreteSection, ByRef CC As ConcreteCode, ByRef MyL As BeamLoad, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef OptIncludeAxial As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptRecalcMPLmpls As Boolean, ByRef MPLwithoutConcrete As Double, ByRef MPLwithConcrete As Double, ByRef IsSLS As Boolean, ByRef UsedGFRP As Boolean)
-            Dim myRCsolver As New RCsolver
+            Dim myRCsolver As New ShearDesign.ShearCalculator
             Dim myCode As Integer = CC.Index
             Dim Code_Selected As Integer
             If CC.IsACI Then

@@ -111,7 +111,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             If IsAlreadyDone Then
                 Dim myxmlres As New FormulaFormatting.FractionBuilder
-                Dim MsCalc As New SteelBeamCalculator
+                Dim MsCalc As New SteelDesignChecks.BeamChecker
                 Dim CombName As String = Nothing
 
                 MsCalc.Analyze_SteelBeamComb(MySteelSECT, MYL, MYBC, CombName, SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo.UnitSystem, 0, False, MyXL, DS.ProjectInfo)
@@ -185,7 +185,7 @@ Partial Module MOD_PileSettlementAnalysis
             ReDim MPLwithoutConcrete(NN)
 
 
-            Dim myCalc As RCsolver = New RCsolver
+            Dim myCalc As ShearDesign.ShearCalculator = New ShearDesign.ShearCalculator
             Dim ConcCode As ConcreteCode = MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex)
 
 

@@ -1218,8 +1218,8 @@ Module MOD_SlabStripGenerator
 
                     Dim myAngle As Double = FindAnglefromX(x.N1, x.N2)
 
-                    Dim R_Bot As New ReinforcementSet
-                    Dim R_Top As New ReinforcementSet
+                    Dim R_Bot As New SectionModule.RebarGroup
+                    Dim R_Top As New SectionModule.RebarGroup
                     ' |cos| rounds to 0.0 below 0.05, that is within about 2.9° of ±90°. Such
                     ' segments get the xx sets and all others the yy sets.
                     If Math.Round(Math.Abs(Math.Cos(myAngle)), 1) = 0.0 Then
@@ -1265,8 +1265,8 @@ Module MOD_SlabStripGenerator
                 ReDim GenerateConcreteSectionFromStripSeg.RStop(0 To jmax)
 
                 For j = 0 To jmax
-                    GenerateConcreteSectionFromStripSeg.RStop(j) = New ReinforcementSet
-                    Dim RR As ReinforcementSet
+                    GenerateConcreteSectionFromStripSeg.RStop(j) = New SectionModule.RebarGroup
+                    Dim RR As SectionModule.RebarGroup
                     RR = o.RTOP(j).clone
                     ' N is rebuilt from the section width and spacing, at least 1. Example: Bf
                     ' 1200 with spacing 150 gives 8.
@@ -1281,8 +1281,8 @@ Module MOD_SlabStripGenerator
                 ReDim GenerateConcreteSectionFromStripSeg.RSbot(0 To jmax)
 
                 For j = 0 To jmax
-                    GenerateConcreteSectionFromStripSeg.RSbot(j) = New ReinforcementSet
-                    Dim RR As ReinforcementSet
+                    GenerateConcreteSectionFromStripSeg.RSbot(j) = New SectionModule.RebarGroup
+                    Dim RR As SectionModule.RebarGroup
                     RR = o.RBOT(j).clone
                     RR.N = Math.Max((GenerateConcreteSectionFromStripSeg.Bf / RR.Space), 1.0)
                     GenerateConcreteSectionFromStripSeg.RSbot(j) = RR.clone
@@ -2042,7 +2042,7 @@ Module MOD_SlabStripGenerator
             If PassBotReinforcement = True Then
                 o.RBOT.Clear()
                 For i = 0 To C.RSbot.GetUpperBound(0)
-                    Dim R As New ReinforcementSet
+                    Dim R As New SectionModule.RebarGroup
                     R = C.RSbot(i).clone
                     ' With UseSpacing set, bar generation uses the larger of N and width /
                     ' spacing.
@@ -2059,7 +2059,7 @@ Module MOD_SlabStripGenerator
             If PassTopReinforcement = True Then
                 o.RTOP.Clear()
                 For i = 0 To C.RStop.GetUpperBound(0)
-                    Dim R As New ReinforcementSet
+                    Dim R As New SectionModule.RebarGroup
                     R = C.RStop(i).clone
                     R.UseSpacing = True
                     R.Space = o.Width * MyI.ConvLD / R.N
