@@ -452,7 +452,7 @@ Partial Module MOD_Footings
                 Dim MyPen As Pen = New Pen(Color.Red)
                 MyPen.DashStyle = DashStyle.Dash
 
-                Dim Res As PunchingShearStageResults
+                Dim Res As StripModel.ResultGroup
                 ' Any failure, such as no results for stage MyN, is caught and leaves the plot
                 ' without perimeters.
                 Try
@@ -472,7 +472,7 @@ Partial Module MOD_Footings
                 Dim MyPen As Pen = New Pen(Color.OrangeRed)
                 MyPen.DashStyle = DashStyle.Dash
 
-                Dim Res As PunchingShearStageResults
+                Dim Res As StripModel.ResultGroup
                 Try
                     Res = PunchingResults.StageResTension(MyN)
                     For Each RC In Res.Cases

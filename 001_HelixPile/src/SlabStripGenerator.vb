@@ -2163,8 +2163,8 @@ Module MOD_SlabStripGenerator
             ' Create one stage result per entry in F.IsActive, including inactive cases, so
             ' StageRes(i).MyN = i.
             For i = 0 To F.IsActive.GetUpperBound(0)
-                Dim stageres As New PunchingShearStageResults
-                Dim stageResT As New PunchingShearStageResults
+                Dim stageres As New StripModel.ResultGroup
+                Dim stageResT As New StripModel.ResultGroup
                 stageres.MyN = i
                 Dim indxP As Integer = -1
 
@@ -2177,7 +2177,7 @@ Module MOD_SlabStripGenerator
                     indxP += 1
 
                     If p.MyPile.IsActive(i) Then
-                        Dim pv As New PunchingShearPerimeter
+                        Dim pv As New StripModel.LoadCase
                         'there is 1 P.shear perimeter per pile and load case
 
                         pv = GenerateInitialPunchingZone(p, F.T, xF, yF, DS.ProjectInfo, F, indxP, i, False)
@@ -2185,7 +2185,7 @@ Module MOD_SlabStripGenerator
                         ' Only piles with a header plate get a tension perimeter.
                         If p.UseHeaderPlate Then
                             'generate also the tension regionis different it has angle 0 with the vertical or direction same as pile
-                            Dim pvT As New PunchingShearPerimeter
+                            Dim pvT As New StripModel.LoadCase
                             pvT = GenerateInitialPunchingZone(p, F.T, xF, yF, DS.ProjectInfo, F, indxP, i, True)
                             stageResT.Cases.Add(pvT)
 
@@ -2200,8 +2200,8 @@ Module MOD_SlabStripGenerator
             Next
 
         End Sub
-        Public Shared Function GenerateInitialPunchingZone(ByRef p As FootingPile, ByRef T As Double, ByRef xF() As Double, ByRef yF() As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As Footing, ByRef iPILE As Integer, ByRef MyN As Integer, ByVal LookAtTension As Boolean) As PunchingShearPerimeter
-            GenerateInitialPunchingZone = New PunchingShearPerimeter
+        Public Shared Function GenerateInitialPunchingZone(ByRef p As FootingPile, ByRef T As Double, ByRef xF() As Double, ByRef yF() As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As Footing, ByRef iPILE As Integer, ByRef MyN As Integer, ByVal LookAtTension As Boolean) As StripModel.LoadCase
+            GenerateInitialPunchingZone = New StripModel.LoadCase
             Dim PdZ As Double = 0.0  'Plate thickness
             If p.UseHeaderPlate Then
                 If p.PlateT > 0.0 Then PdZ = p.PlateT
@@ -3021,7 +3021,7 @@ Module MOD_SlabStripGenerator
                 F.PunchingResults.RAT_MAX = Math.Max(F.PunchingResults.RAT_MAX, o.RAT_MAX)
             Next
         End Sub
-        Public Shared Sub PunchingShearPerimeterCalcCapEtc(ByRef o As PunchingShearPerimeter, ByRef FT As Footing, ByRef fvc As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef FS As Double, ByRef MyN As Integer, ByVal OptTensionOnly As Boolean)
+        Public Shared Sub PunchingShearPerimeterCalcCapEtc(ByRef o As StripModel.LoadCase, ByRef FT As Footing, ByRef fvc As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef FS As Double, ByRef MyN As Integer, ByVal OptTensionOnly As Boolean)
             ' Lt is the total length of all perimeter pieces.
             Dim Lt As Double = 0.0
             For Each p In o.PERS
