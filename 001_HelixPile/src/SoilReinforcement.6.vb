@@ -152,7 +152,7 @@ Partial Module SoilReinforcement
 
     End Sub
 
-    Public Sub SlabSupportFactoredMomentsShears(ByRef Strut As Support, ByRef i As Integer, ByRef Wall As ConcreteSection, ByRef DSW As Double, ByRef DSE As Double, ByRef Unit As ProjectInfo2, ByRef Walls() As ConcreteSection, ByRef Concretes() As Material)
+    Public Sub SlabSupportFactoredMomentsShears(ByRef Strut As Support, ByRef i As Integer, ByRef Wall As ConcreteSection, ByRef DSW As Double, ByRef DSE As Double, ByRef Unit As ProjectInfo2, ByRef Walls() As ConcreteSection, ByRef Concretes() As MaterialRoutines.Material)
 
         'factored moment on slab strip
         Dim wUW As Double = SlabDesign.W_Slab(Wall, Unit.UnitSystem, Unit, Concretes(Wall.ConcMatIndex).UnitWeight)
@@ -226,7 +226,7 @@ Partial Module SoilReinforcement
 
     End Sub
 
-    Public Sub SlabSupportFactoredMomentsShearsFEM(ByRef Strut As Support, ByRef i As Integer, ByRef Wall As ConcreteSection, ByRef DSW As Double, ByRef DSE As Double, ByRef Unit As ProjectInfo2, ByRef Concretes() As Material)
+    Public Sub SlabSupportFactoredMomentsShearsFEM(ByRef Strut As Support, ByRef i As Integer, ByRef Wall As ConcreteSection, ByRef DSW As Double, ByRef DSE As Double, ByRef Unit As ProjectInfo2, ByRef Concretes() As MaterialRoutines.Material)
 
         'factored moment on slab strip
         Dim wUW As Double = SlabDesign.W_Slab(Wall, Unit.UnitSystem, Unit, Concretes(Wall.ConcMatIndex).UnitWeight)
@@ -289,7 +289,7 @@ Partial Module SoilReinforcement
 
     End Function
 
-    Public Function StrutCenterSettlementTimber(ByRef Lb As Double, ByRef Beam As TimberSection, ByRef Report As FractionBuilder, ByRef Unit As ProjectInfo2, ByRef Concretes() As Material) As Double
+    Public Function StrutCenterSettlementTimber(ByRef Lb As Double, ByRef Beam As TimberSection, ByRef Report As FractionBuilder, ByRef Unit As ProjectInfo2, ByRef Concretes() As MaterialRoutines.Material) As Double
 
         Dim Inert As Double
         Dim Fbb As Double
