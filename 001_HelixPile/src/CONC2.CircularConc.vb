@@ -51,9 +51,9 @@ Friend Class ConcreteOctaSec
     Public nameTrans As String
     Public ShearSpace As Double
     Friend SectionConcreteSection As ConcreteSection
-    Friend DetailedSection As ConcreteDetailedSection
+    Friend DetailedSection As SectionAnalysis.SectionState
     Friend SectionConcreteSectionYY As ConcreteSection
-    Friend DetailedSectionYY As ConcreteDetailedSection
+    Friend DetailedSectionYY As SectionAnalysis.SectionState
     ''' <summary>
     ''' If true, the reinforcement is manually defined by the user
     ''' </summary>
@@ -431,7 +431,7 @@ Friend Class ConcreteOctaSec
         Me.SectionConcreteSection.H = Me.D
         Me.SectionConcreteSection.RStop(0).C = Me.hc
         ReDim Me.SectionConcreteSection.RStop(0)
-        Me.SectionConcreteSection.RStop(0) = New ReinforcementSet
+        Me.SectionConcreteSection.RStop(0) = New SectionModule.RebarGroup
         ' Bar diameter comes from area as d = √(4A/π); for A = 3.14, d ≈ 2.0.
         Me.SectionConcreteSection.RStop(0).R.D = Math.Sqrt(4 * Me.Along / Math.PI)
         Me.SectionConcreteSection.RStop(0).R.Name = Me.nameLong
@@ -526,7 +526,7 @@ Friend Class ConcreteOctaSec
     ''' DetailedSectionYY.
     ''' </summary>
     Public Sub ParametrizationConcreteDetailedSection(ByVal ConcCodeIndex)
-        DetailedSection = New ConcreteDetailedSection
+        DetailedSection = New SectionAnalysis.SectionState
         Dim phi_bar As Double = GFRP_DesignCode.Return_PHI_MAT()
         SectionConcreteSection.SetFcFy(Concrete, RebarSteel)
 
@@ -540,7 +540,7 @@ Friend Class ConcreteOctaSec
 
         SectionConcreteSectionYY.SetFcFy(Concrete, RebarSteel)
         SectionConcreteSectionYY.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
-        DetailedSectionYY = New ConcreteDetailedSection
+        DetailedSectionYY = New SectionAnalysis.SectionState
         DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, PI / 2, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
         DetailedSectionYY.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), phi_bar, Project3D.GeneralInfo, , True, PI / 2)
 

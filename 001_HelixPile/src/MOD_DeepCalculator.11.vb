@@ -284,11 +284,11 @@ Partial Module MOD_DeepCalculator
                                          ByRef F As MOD_Footings.Footing,
                                          ByRef P3 As Project3D_Deep,
                                          ByRef MySL As List(Of Soil),
-                                         ByRef UserSoilCodeIndex1 As General_SoilCode)
+                                         ByRef UserSoilCodeIndex1 As SoilCodeDefaults.SoilCodeSet)
 
             Dim LcBoring As New Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(LcBoring, False, False)
-            Dim ScratchWriter As New ScratchWriter()
+            Dim ScratchWriter As New FileUtilities.LogFile()
             Dim myList As New List(Of Stage)
             'temporary soil parameters and propertied used for spring calculations
             For i As Integer = 0 To DS.GetNumberOfStages()
@@ -320,7 +320,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub SetSoilSpringActiveAtRestPassive(ByRef MyN As Integer, ByRef aSUR As Double, ByRef ST As MOD_StageClass.Stage, ByRef s As SoilSpring)
+        Public Shared Sub SetSoilSpringActiveAtRestPassive(ByRef MyN As Integer, ByRef aSUR As Double, ByRef ST As MOD_StageClass.Stage, ByRef s As SoilMath.SoilData2)
             Dim KangleA As Double = Math.PI / 2
             Dim Beta As Double = 0
 
@@ -336,7 +336,7 @@ Partial Module MOD_DeepCalculator
             s.So(MyN) = (1 - Math.Sin(s.Fr(MyN))) * s.Sv(MyN)
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As General_SoilCode)
+        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             If DS.Stages(MyN).EQ_Use = False Then Exit Sub
             ' Soils are cloned once and the same list is passed for every wall result.
             Dim MyTempSoils As New List(Of Soil)
@@ -353,7 +353,7 @@ Partial Module MOD_DeepCalculator
 
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As General_SoilCode, ByRef MySoils As List(Of Soil))
+        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of Soil))
 
             Dim MyBoring = DS.BoringAtX(w.RES.x, MyN, P3.Soils)
             MOD_Seismic.SeismicWallResultCalculator.Calculate_Seismic_Pres(MyN, w, DS.Stages(MyN), MyBoring, tempUserCode, False, Nothing, DS, MySoils, False, Nothing, Nothing, P3)
@@ -378,7 +378,7 @@ Partial Module MOD_DeepCalculator
             Next
 
 
-            Dim tempUserCode As New General_SoilCode 'setup default temp code
+            Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet 'setup default temp code
             DS.Return_TempUserCode(0, tempUserCode)
             For Each w In F.SideWalls
                 For Each u In w.RES
@@ -396,7 +396,7 @@ Partial Module MOD_DeepCalculator
         ''' factors come last so they scale the stresses just computed.
         ''' </summary>
         Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef MyN As Integer)
-            Dim tempUserCode As New General_SoilCode 'setup default temp code
+            Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet 'setup default temp code
             DS.Return_TempUserCode(MyN, tempUserCode)
             ' Surcharges here use no strength factor and no earthquake; seismic pressures are
             ' added afterwards.
@@ -427,7 +427,7 @@ Partial Module MOD_DeepCalculator
         ''' Only the first soil-code entry is used. Passive stresses are divided by F_RES, so F_RES
         ''' = 1.5 turns Sp = 30 into 20. Active and at-rest stresses are multiplied by F_DriveEarth.
         ''' </summary>
-        Public Shared Sub AdjustSideWallPressuresForSoilCode(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef tempUserCode As General_SoilCode)
+        Public Shared Sub AdjustSideWallPressuresForSoilCode(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             Dim LF_Kp As Double = tempUserCode.S(0).F_RES
             If LF_Kp <> 1.0 Then AdjustPassiveSoilPressuresDueToSoilCodeFooting(MyN, F, LF_Kp)
             Dim LF_Ka As Double = tempUserCode.S(0).F_DriveEarth

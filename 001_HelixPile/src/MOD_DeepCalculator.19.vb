@@ -11,7 +11,7 @@ Partial Module MOD_DeepCalculator
         ''' </summary>
         Public Shared Sub StripSurcharge_ElasticToVerticalThenKa(ByRef S1 As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef MyW As WallResults,
                                    ByRef MyST As MOD_StageClass.Stage, ByRef LF As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
-                                   ByRef tempUserCode As General_SoilCode, ByRef P3 As Project3D_Deep)
+                                   ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As Project3D_Deep)
 
             If LF = 0 Then Exit Sub
             If S1.IsActive(MyN) = False Then Exit Sub
@@ -31,7 +31,7 @@ Partial Module MOD_DeepCalculator
             Dim L1 As Double, R1 As Double, L2 As Double, R2 As Double, hL As Double
             Dim sL As Soil, sR As Soil
             Dim isRect As Boolean
-            Dim d As New Dpoint
+            Dim d As New GraphDrawing2.DataPoint
 
             L1 = S1.x(0)
             R1 = S1.z(0, MyN)
@@ -175,7 +175,7 @@ Partial Module MOD_DeepCalculator
         End Sub
 
 
-        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef S As MOD_Surcharges.Surcharge, ByRef tempUserCode As General_SoilCode, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub StripSurcharge_CiriaSP95_1993_MEthod(ByRef MyN As Integer, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef ST As MOD_StageClass.Stage, ByRef S As MOD_Surcharges.Surcharge, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef P3 As Project3D_Deep)
             '''CIRIA Report No. 104: Soil Mechanics in Sheet Pile Wall Design
             'see chapter 6.1
             With S

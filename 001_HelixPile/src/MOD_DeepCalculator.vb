@@ -4,7 +4,7 @@ Partial Module MOD_DeepCalculator
     ''' values. Any new array added to SoilSpring must be listed here, or it will keep its old
     ''' length.
     ''' </summary>
-    Public Sub Redim_SoilSpringStages(ByRef S As MOD_SoilSpringDeepEX.SoilSpring, ByRef n As Integer)
+    Public Sub Redim_SoilSpringStages(ByRef S As SoilMath.SoilData2, ByRef n As Integer)
         ReDim Preserve S.SoilType(n)
         ReDim Preserve S.InitialUndrained(n)
         ReDim Preserve S.SoilIndex(n)
@@ -60,7 +60,7 @@ Partial Module MOD_DeepCalculator
                 ' elevation setup works on its own instance rather than the project's.
                 For Each mys As MOD_Footings.PerimeterWall In F.SideWalls
                     For Each mys2 As MOD_WallResults.WallResults In mys.Res
-                        Dim myb As New MOD_BoringClass.Boring(False)
+                        Dim myb As New BoringHelpers.Boring(False)
                         P3.Borings(DS.BoringIndex).CopyTo(myb, False, False)
 
                         SetUpSideWallElevations(myb, DS, mys2.RES)
@@ -68,7 +68,7 @@ Partial Module MOD_DeepCalculator
                 Next
             End If
         End Sub
-        Public Shared Sub SetUpSideWallElevations(ByRef MyB As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyWres As MOD_WallResults.WallBeamResults)
+        Public Shared Sub SetUpSideWallElevations(ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyWres As MOD_WallResults.WallBeamResults)
             Dim myStages As Integer = DS.GetNumberOfStages()
             '
             Dim ELsurface As Double
@@ -318,13 +318,13 @@ Partial Module MOD_DeepCalculator
                                                                             ByRef DS As MOD_DesignSection.DesignSection,
                                                                             ByRef MyST As MOD_StageClass.Stage,
                                                                             ByRef MyGWT As MODwater.GroundWater,
-                                                                            ByRef MyB As MOD_BoringClass.Boring,
+                                                                            ByRef MyB As BoringHelpers.Boring,
                                                                             ByRef MySoils As List(Of MODsoils.Soil),
-                                                                            ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                                                                            ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                                             ByRef UseCustomLineMode As Boolean,
                                                                             ByRef Windex As Integer,
-                                                                            ByRef MyI As MODprojectInfo.ProjectInformation,
-                                                                            ByRef MyScratch As MOD_ScratchWriter.ScratchWriter,
+                                                                            ByRef MyI As ProjectInfoHelper.ProjectInfo2,
+                                                                            ByRef MyScratch As FileUtilities.LogFile,
                                                                             ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
             ' Order is kept: water pressures, then vertical stresses, then spring activation, then
@@ -339,11 +339,11 @@ Partial Module MOD_DeepCalculator
         ''' Summary of all used water distribution models
         ''' </summary>
         Public Shared Sub Calculate_WaterPressures(ByVal n As Integer, ByRef MyW As MOD_WallResults.WallResults, ByRef MyST As MOD_StageClass.Stage, _
-                                                   ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MyBR As MOD_BoringClass.Boring, _
-                                                   ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MySoils As List(Of MODsoils.Soil), _
-                                                   ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, _
+                                                   ByRef MyGWT As MODwater.GroundWaterStageData, ByRef MyBR As BoringHelpers.Boring, _
+                                                   ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySoils As List(Of MODsoils.Soil), _
+                                                   ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, _
                                                    ByRef DS As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByVal PlaceWaterPressuresFlowNet As Boolean, _
-                                                    ByRef MyScratch As MOD_ScratchWriter.ScratchWriter, ByRef P3 As MOD_3D_Project.Project3D_Deep)
+                                                    ByRef MyScratch As FileUtilities.LogFile, ByRef P3 As MOD_3D_Project.Project3D_Deep)
 
 
             Dim MyMsg As String
@@ -379,7 +379,7 @@ Partial Module MOD_DeepCalculator
                         MyST.MyXML.Add_SimpleText("Water pressures are calculated with 1D flow method for stage: " & MyST.Name)
                         Dim myR As Double
                         Dim dhw1, dhw2 As Double
-                        Dim MyBoring, MyBoring_rm As MOD_BoringClass.Boring
+                        Dim MyBoring, MyBoring_rm As BoringHelpers.Boring
                         ' This reads DS.UseCustomLineMode, not the UseCustomLineMode argument.
                         If DS.UseCustomLineMode = True Then
                             MyR = Math.Round(MyW.RES.x, 3)

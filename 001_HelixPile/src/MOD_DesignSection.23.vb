@@ -450,7 +450,7 @@ Partial Module MOD_DesignSection
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "CPTlog"
-                        Project3D.CPTlogs.Add(New CPTlog(0))
+                        Project3D.CPTlogs.Add(New CptAnalysis.CptSounding(0))
                         Dim UB As Integer = Project3D.CPTlogs.Count - 1
                         Project3D.CPTlogs(UB).ReadFromXML(XN)
                 End Select
@@ -665,7 +665,7 @@ Partial Module MOD_DesignSection
         ''' Returns True when every point has exactly the same Y. There is no tolerance, so 1.0 and
         ''' 1.0000001 count as different. An array with one point, or none, counts as level.
         ''' </summary>
-        Function CheckSurfaceIsLevel(ByRef S() As Dpoint) As Boolean
+        Function CheckSurfaceIsLevel(ByRef S() As GraphDrawing2.DataPoint) As Boolean
 
             'Verify if the surface is level
             CheckSurfaceIsLevel = False

@@ -104,10 +104,10 @@ Module MOD_ExternalLoadImporter
         ''' Lower-left corner of all connection points, or Nothing when there are no items. Points
         ''' (3, 1) and (-2, 5) give (-2, 1). Z stays at its default.
         ''' </summary>
-        Public Function ReturnMinXY() As Node3D
+        Public Function ReturnMinXY() As SlabReinforcement.SlabPoint
             If Items Is Nothing Then Return Nothing
             If Items.Count = 0 Then Return Nothing
-            Dim outV As New Node3D
+            Dim outV As New SlabReinforcement.SlabPoint
             outV.X = Items(0).PT.X
             outV.Y = Items(0).PT.Y
             If Items.Count > 0 Then
@@ -121,10 +121,10 @@ Module MOD_ExternalLoadImporter
         ''' <summary>
         ''' Upper-right corner of all connection points. Points (3, 1) and (-2, 5) give (3, 5).
         ''' </summary>
-        Public Function ReturnMaxXY() As Node3D
+        Public Function ReturnMaxXY() As SlabReinforcement.SlabPoint
             If Items Is Nothing Then Return Nothing
             If Items.Count = 0 Then Return Nothing
-            Dim outV As New Node3D
+            Dim outV As New SlabReinforcement.SlabPoint
             outV.X = Items(0).PT.X
             outV.Y = Items(0).PT.Y
             If Items.Count > 0 Then
@@ -144,7 +144,7 @@ Module MOD_ExternalLoadImporter
     Public Class ExternalLoadConnection
         Public TAG As String
         Public JointName As String
-        Public PT As New Node3D
+        Public PT As New SlabReinforcement.SlabPoint
         Public DeepFNDTYPE As Integer = 0 'Intended type of the foundation: 0 = single support, 1 = footing (pile cap)
         ''' <summary>
         ''' -1 means unassigned. ImportLoadsToDesignSections then assigns a section and writes its
@@ -410,9 +410,9 @@ Module MOD_ExternalLoadImporter
         Public Shared Sub ImportLoadsToDesignSections(ByRef P3 As Project3D_Deep, ByRef o As ExternalLoadImporter, ByVal OptAskFooting As Boolean)
             Dim cnt As Integer = -1
             Dim DSindex As Integer
-            Dim MinXY As Node3D = Nothing
-            Dim MaxXY As Node3D = Nothing
-            Dim MinMaxDifference As New Node3D
+            Dim MinXY As SlabReinforcement.SlabPoint = Nothing
+            Dim MaxXY As SlabReinforcement.SlabPoint = Nothing
+            Dim MinMaxDifference As New SlabReinforcement.SlabPoint
             Dim pcAreaX As Double, pcAreaY As Double
             ' The bounding box and centre are computed only in single-mat mode. Otherwise pcAreaX
             ' and pcAreaY stay 0 and the pile cap keeps the size set by SetDefault.
@@ -564,7 +564,7 @@ Module MOD_ExternalLoadImporter
                                 ' Set max stages to be the higher of currentStages or NumStage
                                 NumStage = Math.Max(NumStage, currentStages)
 
-                                Dim nd As New Node3D
+                                Dim nd As New SlabReinforcement.SlabPoint
                                 nd = e.PT.Clone
                                 If o.ImportToSingleMat = True AndAlso MinXY Is Nothing Then
                                     nd = MinMaxDifference.Clone
@@ -994,7 +994,7 @@ Module MOD_ExternalLoadImporter
         ''' mult is 0.001 and length mult is 1/12, so 12000 lb-in becomes 12000 × 0.001 × 1/12 = 1
         ''' before the unit-system converters apply.
         ''' </summary>
-        Public Shared Sub SetConversions(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef u As SAP2000v1.eUnits, ByRef MyI As ProjectInformation)
+        Public Shared Sub SetConversions(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef u As SAP2000v1.eUnits, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim s() As String = u.ToString.Split("_")
 
             ' Lsap is the source unit system passed to the converters: 1 for the lb, kip, in and
@@ -1298,7 +1298,7 @@ Module MOD_ExternalLoadImporter
                 Dim PointObject As ETABSv1.cPointObj = SapModel.PointObj
                 For Each jointName In jointNames
                     ' Create a structure to hold the joint coordinates
-                    Dim joint As New Node3D
+                    Dim joint As New SlabReinforcement.SlabPoint
 
                     ' Retrieve coordinates from ETABS
                     Dim ret0 As Integer = SapModel.PointObj.GetCoordCartesian(jointName, joint.X, joint.Y, joint.Z)
@@ -1436,7 +1436,7 @@ Module MOD_ExternalLoadImporter
             FileClose(FID)
             Return OutLst
         End Function
-        Public Shared Sub SetConversionsETABS(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef u As ETABSv1.eUnits, ByRef MyI As ProjectInformation)
+        Public Shared Sub SetConversionsETABS(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef u As ETABSv1.eUnits, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim s() As String = u.ToString.Split("_")
 
             Dim Lsap As Integer = 1 'unit system of the ETABS values
@@ -1471,7 +1471,7 @@ Module MOD_ExternalLoadImporter
         ''' String form used for tab files. The force unit must match a token exactly, ignoring
         ''' case, and length is read from the moment unit text.
         ''' </summary>
-        Public Shared Sub SetConversionsETABS(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef UnitsF As String, ByRef UnitsM As String, ByRef MyI As ProjectInformation)
+        Public Shared Sub SetConversionsETABS(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef UnitsF As String, ByRef UnitsM As String, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             Dim Lsap As Integer = 1 'unit system of the ETABS values
             Dim mult As Double = 1.0
             Dim DimF As Double
@@ -1840,7 +1840,7 @@ Module MOD_ExternalLoadImporter
             Next
             Return JRD
         End Function
-        Public Shared Sub SetConversionsRobot(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef robotPrefs As IRobotProjectPreferences, ByRef MyI As ProjectInformation)
+        Public Shared Sub SetConversionsRobot(ByRef convL As Double, ByRef convF As Double, ByRef convM As Double, ByRef robotPrefs As IRobotProjectPreferences, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             convL = 1.0
             convF = 1.0 'N
             convM = 1.0 'Nm

@@ -83,12 +83,12 @@ Partial Module MOD_Footings
         ''' Each bar becomes one round tube through its nodes in order, with r = R.D *
         ''' GeneralInfo.ConvDX. An empty list adds nothing.
         ''' </summary>
-        Public Sub updateRebarSet3D(ByRef L As List(Of MOD_SlabStrip.Rebar3D))
+        Public Sub updateRebarSet3D(ByRef L As List(Of StripModel.PlacedRebar))
             Dim r As Double
             For Each R0 In L
                 r = R0.R.D * GeneralInfo.ConvDX
                 Dim ccx As New List(Of Double), cxy As New List(Of Double), cxZ As New List(Of Double)
-                Dim ND As MOD_RC_Slab.Node3D
+                Dim ND As SlabReinforcement.SlabPoint
                 For Each ND In R0.N
                     ccx.Add(ND.X) : cxy.Add(ND.Y) : cxZ.Add(ND.Z)
                 Next

@@ -47,14 +47,14 @@ Partial Module MOD_Footings
         Public DetectPathPlan As MOD_NewDrawingFunctions.DetectionPath
         '-----------------------------------------------------
         Public Piles As New List(Of FootingPile)
-        Public RES As New MOD_PileCapResults.PileCapResults
+        Public RES As New DeformationPlotHelpers.PileCapResults
         ' DESIGN OPTIONS
         Public PilesAreFixed As Boolean
         Public PileCapLatLoadSharePercent As Double
         Public LoadingMode As Integer = 0
         Public Const LoadingModeType_OneLoad As Integer = 0
         Public Const LoadingModeType_LoadGroups As Integer = 1
-        Public MyLoads As New List(Of MOD_LoadGroup.LoadGroup) ' Used for multiple load cases (up to 12 and up to 10 loading groups
+        Public MyLoads As New List(Of Loads.LoadGroup) ' Used for multiple load cases (up to 12 and up to 10 loading groups
         Public LateralGroupMode As Integer = 0
         Public VerticalGroupMode As Integer = 0
         Public Const GroupMode_Ignore As Integer = -1
@@ -80,12 +80,12 @@ Partial Module MOD_Footings
         Public RunTimeSidewallSprings As New List(Of slabSpring)
         Public RestrainSlabSprings As New List(Of slabSpring)
         Public pilegroupAnalysis As MOD_PyPileGroup.Pilegroup 'PyPile pilegroup object
-        Public CapMeshResults As New List(Of MOD_PileCapResults.PileCapMeshResults)
-        Public CapMeshResultsDyn As New List(Of List(Of MOD_PileCapResults.PileCapMeshResults))
-        Public soilMeshResults As New List(Of MOD_PileCapResults.SoilmeshResults)
-        Public UserPerimeter As New ModBorings.SurfaceLine
+        Public CapMeshResults As New List(Of DeformationPlotHelpers.DeformationPlot)
+        Public CapMeshResultsDyn As New List(Of List(Of DeformationPlotHelpers.DeformationPlot))
+        Public soilMeshResults As New List(Of DeformationPlotHelpers.PileGraphicsData)
+        Public UserPerimeter As New SurfaceLineModule.SurfaceLine
         Public MyAreaLoads As New List(Of MOD_AreaLoad.AreaLoad)
-        Public MyLinearLoads As New List(Of MOD_LineLoading.LinearLoad)
+        Public MyLinearLoads As New List(Of LinearLoadModule.LinearLoad)
         '--------------- Graphics objects
         ' Loads
         Private graphicObjectsLoads As New List(Of GraphicsObjectInt)
@@ -104,14 +104,14 @@ Partial Module MOD_Footings
 
         Private graphicObjects3dSoil As New List(Of GraphicsObjectInt)
         '-----------------Design optimization -----------------
-        Public SlabStrips As New List(Of MOD_SlabStrip.SlabStrip)
-        Public PreferredReinforcements As New MOD_SlabStrip.SlabPreferredReinforcementSets
+        Public SlabStrips As New List(Of StripModel.SlabStrip)
+        Public PreferredReinforcements As New StripModel.PreferredReinforcements
         '----------------------------SLab checks
         Public TreatAsSlab As Boolean = True 'determines if the footing is designed as slab + flexure
         Public RAT_MAX_STR As Double = 0 'Max strength value (used for the plot)
         Public RAT_MAX_STR_MOMENT As Double = 0 'Max strength value for flexure
         Public RAT_MAX_STR_SHEAR As Double = 0 'Max strength for two way shear
-        Public PunchingResults As New MOD_SlabStrip.PunchingResultsHolder 'Punching shear results
+        Public PunchingResults As New StripModel.SummaryTableBuilder 'Punching shear results
         Public SteelMatIndex As Integer = 0 ' Only valid if footing is steel
         ' Perimeter walls
         Public UseSideWalls As Boolean = False
@@ -155,7 +155,7 @@ Partial Module MOD_Footings
     End Class
     Public Footings As New List(Of Footing)
 
-    Sub Draw_Footings(ByRef g As Drawing.Graphics, ByRef FF As List(Of Footing), ByRef MyN As Integer, ByRef MyG As MODgraphs.GraphSetting, ByVal Xo As Double, ByVal Yo As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection, ConsiderYlims As Boolean, y1Min As Double, y1Max As Double)
+    Sub Draw_Footings(ByRef g As Drawing.Graphics, ByRef FF As List(Of Footing), ByRef MyN As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal Xo As Double, ByVal Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ConsiderYlims As Boolean, y1Min As Double, y1Max As Double)
         Dim i As Integer
         For i = 0 To FF.Count - 1
 
@@ -240,7 +240,7 @@ Partial Module MOD_Footings
         End If
         Return FX
     End Function
-    Sub Qy_footings(ByRef MyN As Integer, ByRef S As SlopeSurface, ByRef DS As MOD_DesignSection.DesignSection, ByRef F1 As List(Of Footing), ByRef y1 As Double, ByRef y2 As Double, ModifyToLinear As Boolean, ByRef LFP As Double, ByRef P3 As Project3D_Deep)
+    Sub Qy_footings(ByRef MyN As Integer, ByRef S As SlopeStability2.SlopeSurfaceData, ByRef DS As MOD_DesignSection.DesignSection, ByRef F1 As List(Of Footing), ByRef y1 As Double, ByRef y2 As Double, ModifyToLinear As Boolean, ByRef LFP As Double, ByRef P3 As Project3D_Deep)
         If F1.Count = 0 Then Exit Sub
         Dim i, J As Integer
         Dim UB As Integer = S.xs.GetUpperBound(0)

@@ -4,7 +4,7 @@ Partial Module MOD_Helical
     Partial Public Class Helical_Pile
 
 
-        Public Sub DrawSideArrow(ByRef g As Graphics, MyTB As Helical_Anchor, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As Font, OptIncludeShaftFriction As Boolean, ByRef OptShowTension As Boolean)
+        Public Sub DrawSideArrow(ByRef g As Graphics, MyTB As Helical_Anchor, MyStage As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As Font, OptIncludeShaftFriction As Boolean, ByRef OptShowTension As Boolean)
             Dim DimAx As Double
             Dim LAX As Integer
             Dim i As Integer
@@ -100,7 +100,7 @@ Partial Module MOD_Helical
         End Sub
 
 
-        Public Sub DrawSideArrowBeyondPlates(ByRef g As Graphics, ByVal MyTB As Helical_Anchor, MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As Font, OptIncludeShaftFriction As Boolean, ByRef OptShowTension As Boolean)
+        Public Sub DrawSideArrowBeyondPlates(ByRef g As Graphics, ByVal MyTB As Helical_Anchor, MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef ShowStressCheckB As Boolean, ByRef ResultOptionB As Integer, ByRef MyFont As Font, OptIncludeShaftFriction As Boolean, ByRef OptShowTension As Boolean)
             Dim DimAx As Double
             Dim LAX As Integer
             Dim i As Integer
@@ -187,7 +187,7 @@ Partial Module MOD_Helical
         End Sub
 
 
-        Public Sub DrawDistribution(ByRef g As Graphics, MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByRef MyFont As Font, ByRef SCLdraw As Double, TranLevel As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint)
+        Public Sub DrawDistribution(ByRef g As Graphics, MyStage As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyFont As Font, ByRef SCLdraw As Double, TranLevel As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint)
 
             Dim i As Integer
 
@@ -333,7 +333,7 @@ Partial Module MOD_Helical
         End Function
 
 
-        Public Sub DrawPlanHelicalPile(ByRef g As Graphics, ByRef MyN As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByRef HA As Helical_Anchor, ByRef MyXpile As Double, ByRef MyYpile As Double, ByRef THETA As Double, _
+        Public Sub DrawPlanHelicalPile(ByRef g As Graphics, ByRef MyN As Integer, Xo As Integer, Yo As Integer, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, ByRef HA As Helical_Anchor, ByRef MyXpile As Double, ByRef MyYpile As Double, ByRef THETA As Double, _
                                      Optional PlanDetect As DetectionPath = Nothing)
 
             Dim BrushWF As Brush
@@ -494,7 +494,7 @@ Partial Module MOD_Helical
 
                 'External Pipe
                 If HA.HasExternalPipe Then
-                    Dim SBX As SteelBeam
+                    Dim SBX As SteelBeamXml.SteelBeamSection
                     SBX.D = HA.ExternalPipe.Dp
                     SBX.tP = HA.ExternalPipe.Tp
                     SBX.Type = 1 'Tubolare
@@ -512,7 +512,7 @@ Partial Module MOD_Helical
                     CopySections(HA.RC, RC)
 
                     'First generates the DEtailed Section
-                    Dim MyDS As New ConcreteDetailedSection
+                    Dim MyDS As New SectionAnalysis.SectionState
                     MyDS.GRP = New Drawing2D.GraphicsPath
                     MyDS.SetFromConcreteSection(RC, 0, True, False, True, 0, RC.IsBeam, 1, Concrete, RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
 
@@ -535,7 +535,7 @@ Partial Module MOD_Helical
                     ' SectionType values other than 0, 1 and 2 draw no shaft steel and register no
                     ' shaft detection.
                     Case 0
-                        Dim SBX As SteelBeam
+                        Dim SBX As SteelBeamXml.SteelBeamSection
                         SBX.D = HA.Dp
                         SBX.tP = HA.Tp
                         SBX.Type = 1 'Tubolare
@@ -543,7 +543,7 @@ Partial Module MOD_Helical
                         Draw_SteelBeamSection(SBX, 0, g, SCL, X2, Y2, Color.Red, Color.Empty, False, 0, False, Color.Black, ShaftDetect)
 
                     Case 2 'Hea
-                        Dim SBX As SteelBeam
+                        Dim SBX As SteelBeamXml.SteelBeamSection
                         SBX.D = HA.Dp
                         SBX.tP = HA.Tp
                         SBX.Type = 6
@@ -552,7 +552,7 @@ Partial Module MOD_Helical
 
                     ' Type 2 with flange width equal to the depth and every thickness set to Tp.
                     Case 1
-                        Dim SBX As SteelBeam
+                        Dim SBX As SteelBeamXml.SteelBeamSection
                         SBX.D = HA.Dp
                         SBX.bf = HA.Dp
                         SBX.tf = HA.Tp

@@ -16,7 +16,7 @@ Partial Module MOD_ImportDingo
             Dim iType As Integer = 0
             Dim cs As New ConcreteSection(iType)
             Dim secType As Integer
-            Dim sb As New SteelBeam
+            Dim sb As New SteelBeamXml.SteelBeamSection
             sb.Type = 0
             If p.Material.ToLower.StartsWith("conc") Then
                 rebarMaterial = True
@@ -210,7 +210,7 @@ Partial Module MOD_ImportDingo
                                         ' 2.5 cm wall, which is a solid bar. It replaces the
                                         ' standard rebars through UseUserRebars.
                                         Dim rfl As New ReinforcementLayer
-                                        Dim sb1 As New SteelBeam
+                                        Dim sb1 As New SteelBeamXml.SteelBeamSection
                                         InterfaceAdditionalFunctions.CalculateSteelbeamPipe(sb1, 5, 2.5)
                                         sb1.Fy = 550
                                         sb1.E = Steel(0).E
@@ -396,7 +396,7 @@ Partial Module MOD_ImportDingo
                     Dim nLayers As Integer = Math.Max(CInt(length / 3.66), 1)
                     For il = 1 To nLayers
                         Dim cstp As New ConcreteSection(0)
-                        Dim baseSec As New SteelBeam
+                        Dim baseSec As New SteelBeamXml.SteelBeamSection
                         baseSec.Fy = Steel(0).Fb
                         baseSec.E = Steel(0).E
                         Dim sectionDia As Double = 24 + (il - 1) * 2.5
@@ -461,7 +461,7 @@ Partial Module MOD_ImportDingo
 
             Return iDFluid
         End Function
-        Public Sub SetProjectInfoFromInfo(ByRef d As DingoFile, ByRef MyI As ProjectInformation)
+        Public Sub SetProjectInfoFromInfo(ByRef d As DingoFile, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             ' The reset runs first, so fields not set here keep their reset values.
             ResetProjectInfo(MyI, 2)
             MyI.Name = d.ProjectInfo.Name
@@ -480,7 +480,7 @@ Partial Module MOD_ImportDingo
         ''' + A = 0. For example, B = 30, H = 30 and A = 88 give a = 90, discriminant 7396 and tf =
         ''' 1. The smaller positive root is preferred.
         ''' </summary>
-        Public Shared Function GetFlangeThickness(ByVal bm As SteelBeam) As Double
+        Public Shared Function GetFlangeThickness(ByVal bm As SteelBeamXml.SteelBeamSection) As Double
             Dim B As Double = bm.bf
             Dim H As Double = bm.D
             Dim RealArea As Double = bm.A
@@ -507,7 +507,7 @@ Partial Module MOD_ImportDingo
         ''' longitude. Address, city and country are copied from MyI, so project info should be
         ''' filled first.
         ''' </summary>
-        Public Sub ImportLocationSiteToMapRef(ByRef d As DingoFile, ByRef m As MapReference, ByRef MyI As ProjectInformation)
+        Public Sub ImportLocationSiteToMapRef(ByRef d As DingoFile, ByRef m As MapDataHelpers.MapData, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             For Each loc In d.Locations
                 Dim easting As Double
                 Dim northing As Double

@@ -633,7 +633,7 @@ Partial Module MOD_ImportFHWAdatabase
         Dim cptgrouped = projectData.CPTData.GroupBy(Function(c) c.ExplorationName)
 
         ' Initialize cptlog structure
-        P3.CPTlogs = New List(Of CPTlog)
+        P3.CPTlogs = New List(Of CptAnalysis.CptSounding)
 
         ' =====  Extract Groundwater Table as Single Double Value =====
         Dim groundwaterDepth As Double = 3.0  ' Default groundwater depth in meters
@@ -688,7 +688,7 @@ Partial Module MOD_ImportFHWAdatabase
                 cptIndex += 1
 
                 ' Create CPT log with consistent Name handling
-                Dim logEntry As New CPTlog(P3.GeneralInfo.UnitSystem)
+                Dim logEntry As New CptAnalysis.CptSounding(P3.GeneralInfo.UnitSystem)
                 logEntry.Name = explorationGroup.Key  ' Use the grouping key as name
                 logEntry.Name = logEntry.Name.TrimEnd(" "c)  ' Trim any trailing spaces
 
@@ -698,7 +698,7 @@ Partial Module MOD_ImportFHWAdatabase
                 Dim cptPoints As List(Of FHWACPTPoint) = explorationGroup.OrderBy(Function(p) p.Depth).ToList()
 
                 ' GroupBy never yields an empty group, so the upper bound Count - 1 is at least 0.
-                logEntry.Samples = New CPTlogPoint(cptPoints.Count - 1) {}
+                logEntry.Samples = New CptAnalysis.SoilLayer2(cptPoints.Count - 1) {}
                 logEntry.nKT = 15.0  ' Default cone factor
 
                 Dim prevDepth As Double = 0.0
@@ -740,8 +740,8 @@ Partial Module MOD_ImportFHWAdatabase
                 End If
                 ' =====  Convert CPT Data Points to Internal Format with Unified Error Checking=====
                 For i As Integer = 0 To iMaxLastPoint
-                    logEntry.Samples(i) = New CPTlogPoint
-                    logEntry.Samples(i).MyData = New CPT_RAW_DATA
+                    logEntry.Samples(i) = New CptAnalysis.SoilLayer2
+                    logEntry.Samples(i).MyData = New CptAnalysis.CptSample
 
                     ' Basic depth conversion
                     Dim convertedDepth As Double? = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(cptPoints(i).Depth, "tbl_ExplorationCPT", "dbl_KeyDepth")

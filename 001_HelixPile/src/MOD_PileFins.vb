@@ -43,7 +43,7 @@ Module MOD_PileFins
         ''' </summary>
         Public Bf As Double = 0 'applicable only to SECTION_TYPE <> SECTION_PLATE
         'list of 3d points (X= fin dim, Z = depth from top, Y = 0)
-        Public PT As New List(Of Node3D)
+        Public PT As New List(Of SlabReinforcement.SlabPoint)
         ''' <summary>
         ''' Each item is cloned with its TAG, so arrangements that refer to the originals still
         ''' resolve against the copies.
@@ -182,7 +182,7 @@ Module MOD_PileFins
         ''' <summary>
         ''' Takes the pile perimeter PER directly instead of building it from a diameter.
         ''' </summary>
-        Public Function ReturnPerimeterFullNH(ByRef PER As Double, ByRef dFIN As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function ReturnPerimeterFullNH(ByRef PER As Double, ByRef dFIN As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'dp is already in geometric units (i.e. dx conversion)
             Dim Res As Double = PER
             Select Case SECTION_TYPE
@@ -198,7 +198,7 @@ Module MOD_PileFins
         ''' diameter and scales Bf and t by MyI.ConvDX. With fewer than 2 plates it returns the bare
         ''' perimeter.
         ''' </summary>
-        Public Function ReturnPerimeterArroundFinsNH(ByRef PER As Double, ByRef dFIN As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function ReturnPerimeterArroundFinsNH(ByRef PER As Double, ByRef dFIN As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             'Return the length of the perimeter around the fins
             If NPLATES < 2 Then Return PER
             Dim Res As Double
@@ -388,16 +388,16 @@ Module MOD_PileFins
         ''' origin for pile inclination, and only then moved to PileX, PileZ, so the rotation pivots
         ''' on the pile head.
         ''' </summary>
-        Function GenerateDrawNodesPileNH(ByRef PileNodes As List(Of Node3D), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As MODprojectInfo.ProjectInformation, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodesPileNH(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
-            Dim NodesFIN As List(Of Node3D)
+            Dim NodesFIN As List(Of SlabReinforcement.SlabPoint)
             NodesFIN = GenerateDrawNodePositionsNHfull(PileNodes, MyI, LSTART, LOCAL_PILE_ROT_RAD)
             If NodesFIN Is Nothing Then Return NodesFIN
             'Finally use the shifting and rotation point, if any
             If (FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD) <> 0 Then
                 'rotation 
                 If FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD <> 0 Then
-                    For Each nd As Node3D In NodesFIN
+                    For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                         ' Scaling X by the cosine of the total rotation draws the fin as seen from
                         ' the side: 60 degrees halves the width and 90 degrees collapses it to a
                         ' line.
@@ -413,7 +413,7 @@ Module MOD_PileFins
                 Mod_Math.Rotate_CoordinatesMult(NodesFIN, sx, sy, ANGLE_ROT)
             End If
             'shift by PileX, PileZ
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.X += PileX
                 nd.Y += PileZ
             Next
@@ -424,25 +424,25 @@ Module MOD_PileFins
         ''' Builds the fin outline in local pile coordinates: X across the fin and Y along the pile.
         ''' Returns Nothing for a user profile with fewer than two points.
         ''' </summary>
-        Function GenerateDrawNodePositionsNHfull(ByRef PileNodes As List(Of Node3D), ByRef MyI As MODprojectInfo.ProjectInformation, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodePositionsNHfull(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
-            Dim NodesFIN As New List(Of Node3D)
+            Dim NodesFIN As New List(Of SlabReinforcement.SlabPoint)
             Select Case PROFILE_TYPE
                 Case PROF_RECT
-                    NodesFIN.Add(New Node3D With {.X = 0, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = D * MyI.ConvDX, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = D * MyI.ConvDX, .Y = L * MyI.ConvDX})
-                    NodesFIN.Add(New Node3D With {.X = 0, .Y = L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = D * MyI.ConvDX, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = D * MyI.ConvDX, .Y = L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = L * MyI.ConvDX})
                 Case PROF_USER
                     If PT.Count <= 1 Then Return Nothing
                     ' A user profile whose first or last point has a nonzero size is closed back
                     ' to X = 0 at that depth, so the outline starts and ends on the axis.
-                    If PT(0).Z > 0 Then NodesFIN.Add(New Node3D With {.X = 0, .Y = PT(0).X * MyI.ConvDX})
-                    For Each pti As Node3D In PT
-                        NodesFIN.Add(New Node3D With {.X = pti.Z * MyI.ConvDX, .Y = pti.X * MyI.ConvDX})
+                    If PT(0).Z > 0 Then NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = PT(0).X * MyI.ConvDX})
+                    For Each pti As SlabReinforcement.SlabPoint In PT
+                        NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = pti.Z * MyI.ConvDX, .Y = pti.X * MyI.ConvDX})
                     Next
                     Dim ENDpt As Integer = PT.Count - 1
-                    If PT(ENDpt).Z > 0 Then NodesFIN.Add(New Node3D With {.X = 0, .Y = PT(ENDpt).X * MyI.ConvDX})
+                    If PT(ENDpt).Z > 0 Then NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = PT(ENDpt).X * MyI.ConvDX})
             End Select
             'divide as per BasePile
             'ONLY for "PROF_RECT" and for NH pile
@@ -450,7 +450,7 @@ Module MOD_PileFins
             ' LBase holds the position along the pile of every outline point and must stay
             ' index-aligned with NodesFIN. Every insert below goes into both lists at the same
             ' index.
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.Y += LSTART
                 LBase.Add(nd.Y)
             Next
@@ -469,7 +469,7 @@ Module MOD_PileFins
                         Dim xjp1 = PileNodes(i2).X
                         'verify if found section to split is between the next profile Y and not beyond it [ID+1]
                         If Math.Round(LBase(ID), 4) <> Math.Round(xjp1, 4) Then
-                            Dim ph As New Node3D
+                            Dim ph As New SlabReinforcement.SlabPoint
                             ph.Y = L
                             'interpolate value of X along LBase(ID,ID+1)
 
@@ -481,7 +481,7 @@ Module MOD_PileFins
                 End If
             Next
             'change sign to the Y of the PT nodefin in order to be drawn according to a direct system with Down=pozitive 
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 ' This runs after the splitting so that inserted points, whose Y was set from
                 ' positive pile positions, are flipped as well.
                 nd.Y *= -1
@@ -509,23 +509,23 @@ Module MOD_PileFins
         ''' two points for a rectangle, or the user points without closing to the axis. The result
         ''' is an open line.
         ''' </summary>
-        Function GenerateDrawNodePositionsNHEndPlate(ByRef PileNodes As List(Of Node3D), ByRef MyI As MODprojectInfo.ProjectInformation, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodePositionsNHEndPlate(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
-            Dim NodesFIN As New List(Of Node3D)
+            Dim NodesFIN As New List(Of SlabReinforcement.SlabPoint)
             Select Case PROFILE_TYPE
                 Case PROF_RECT
-                    NodesFIN.Add(New Node3D With {.X = D * MyI.ConvDX, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = D * MyI.ConvDX, .Y = L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = D * MyI.ConvDX, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = D * MyI.ConvDX, .Y = L * MyI.ConvDX})
                 Case PROF_USER
                     If PT.Count <= 1 Then Return Nothing
-                    For Each pti As Node3D In PT
-                        NodesFIN.Add(New Node3D With {.X = pti.Z * MyI.ConvDX, .Y = pti.X * MyI.ConvDX})
+                    For Each pti As SlabReinforcement.SlabPoint In PT
+                        NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = pti.Z * MyI.ConvDX, .Y = pti.X * MyI.ConvDX})
                     Next
             End Select
             'divide as per BasePile
             'ONLY for "PROF_RECT" and for NH pile
             Dim LBase As New List(Of Double)
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.Y += LSTART
                 LBase.Add(nd.Y)
             Next
@@ -544,7 +544,7 @@ Module MOD_PileFins
                         Dim xjp1 = PileNodes(i2).X
                         'verify if found section to split is between the next profile Y and not beyond it [ID+1]
                         If Math.Round(LBase(ID), 4) <> Math.Round(xjp1, 4) Then
-                            Dim ph As New Node3D
+                            Dim ph As New SlabReinforcement.SlabPoint
                             ph.Y = L
                             'interpolate value of X along LBase(ID,ID+1)
 
@@ -556,7 +556,7 @@ Module MOD_PileFins
                 End If
             Next
             'change sign to the Y of the PT nodefin in order to be drawn according to a direct system with Down=pozitive 
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.Y *= -1
             Next
             'Mirror the NodesFIN for the else part of the user defined if
@@ -583,9 +583,9 @@ Module MOD_PileFins
         ''' order: squeeze X by the cosine of the rotation, rotate for pile inclination, widen into
         ''' a band, and shift to PileX, PileZ last.
         ''' </summary>
-        Function GenerateDrawNodesPileTFlangeExact(ByRef PileNodes As List(Of Node3D), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyF As PileFinConfiguration, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodesPileTFlangeExact(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef PileX As Double, ByRef PileZ As Double, ByRef ANGLE_PILE_VRAD As Double, ByVal FIN_ROTATION_RAD As Double, ByRef LSTART As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyF As PileFinConfiguration, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
-            Dim NodesFIN As List(Of Node3D)
+            Dim NodesFIN As List(Of SlabReinforcement.SlabPoint)
             'for tflanges the origin should be at pile wall and in a direct coord system (positive = Down)
             NodesFIN = GenerateDrawNodePositionsNHEndPlate(PileNodes, MyI, LSTART, LOCAL_PILE_ROT_RAD)
             If NodesFIN Is Nothing Then Return NodesFIN
@@ -593,7 +593,7 @@ Module MOD_PileFins
             If (FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD) <> 0 Then
                 'rotation 
                 If FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD <> 0 Then
-                    For Each nd As Node3D In NodesFIN
+                    For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                         nd.X *= Math.Cos(FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD)
                     Next
                 End If
@@ -609,7 +609,7 @@ Module MOD_PileFins
             'add the points shifted by R·cos(theta)
 
             Dim ALPHAHVRAD As Double = FIN_ROTATION_RAD - Math.PI / 2
-            Dim FinalFinNodes As New List(Of Node3D)
+            Dim FinalFinNodes As New List(Of SlabReinforcement.SlabPoint)
 
             'this must be handled with reference to LOCAL_PILE_ROT_RAD=0
             If Math.Round(Math.Abs(Math.Cos(ALPHAHVRAD)), 3) = 0 Then
@@ -621,7 +621,7 @@ Module MOD_PileFins
                 ' direction. The copy is walked backwards so the two sides join into one closed
                 ' outline.
                 For i As Integer = NodesFIN.Count - 1 To 0 Step -1
-                    FinalFinNodes.Add(New Node3D With {.X = NodesFIN(i).X - t * MyI.ConvDX * Math.Sin(ALPHAHVRAD), .Y = NodesFIN(i).Y})
+                    FinalFinNodes.Add(New SlabReinforcement.SlabPoint With {.X = NodesFIN(i).X - t * MyI.ConvDX * Math.Sin(ALPHAHVRAD), .Y = NodesFIN(i).Y})
                 Next
             Else
                 'the fin X must be shifted along the direction of the beam
@@ -631,16 +631,16 @@ Module MOD_PileFins
                 ' ConvDX = 1, FIN_ROTATION_RAD = 90 degrees and a vertical pile give offsets of
                 ' ±0.1 in X and none in Y.
                 For i As Integer = 0 To NodesFIN.Count - 1
-                    FinalFinNodes.Add(New Node3D With {.X = NodesFIN(i).X - BfSIN * Math.Cos(ALPHAHVRAD) * Math.Sin(ANGLE_PILE_VRAD), .Y = NodesFIN(i).Y + BfSIN * Math.Cos(ALPHAHVRAD) * Math.Cos(ANGLE_PILE_VRAD)})
+                    FinalFinNodes.Add(New SlabReinforcement.SlabPoint With {.X = NodesFIN(i).X - BfSIN * Math.Cos(ALPHAHVRAD) * Math.Sin(ANGLE_PILE_VRAD), .Y = NodesFIN(i).Y + BfSIN * Math.Cos(ALPHAHVRAD) * Math.Cos(ANGLE_PILE_VRAD)})
                 Next
                 ' The second side runs in reverse so its end meets the start of the first side,
                 ' closing the outline.
                 For i As Integer = NodesFIN.Count - 1 To 0 Step -1
-                    FinalFinNodes.Add(New Node3D With {.X = NodesFIN(i).X + BfSIN * Math.Cos(ALPHAHVRAD) * Math.Sin(ANGLE_PILE_VRAD), .Y = NodesFIN(i).Y - BfSIN * Math.Cos(ALPHAHVRAD) * Math.Cos(ANGLE_PILE_VRAD)})
+                    FinalFinNodes.Add(New SlabReinforcement.SlabPoint With {.X = NodesFIN(i).X + BfSIN * Math.Cos(ALPHAHVRAD) * Math.Sin(ANGLE_PILE_VRAD), .Y = NodesFIN(i).Y - BfSIN * Math.Cos(ALPHAHVRAD) * Math.Cos(ANGLE_PILE_VRAD)})
                 Next
             End If
             'shift by PileX, PileZ
-            For Each nd As Node3D In FinalFinNodes
+            For Each nd As SlabReinforcement.SlabPoint In FinalFinNodes
                 nd.X += PileX
                 nd.Y += PileZ
             Next
@@ -651,25 +651,25 @@ Module MOD_PileFins
         ''' Flange variant: a rectangle Bf wide centred on X = 0, or the user points as given. An
         ''' empty PT gives an empty list, not Nothing.
         ''' </summary>
-        Function GenerateDrawNodePositionsNHfullFlange(ByRef PileNodes As List(Of Node3D), ByRef MyI As MODprojectInfo.ProjectInformation, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodePositionsNHfullFlange(ByRef PileNodes As List(Of SlabReinforcement.SlabPoint), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
-            Dim NodesFIN As New List(Of Node3D)
+            Dim NodesFIN As New List(Of SlabReinforcement.SlabPoint)
             Select Case PROFILE_TYPE
                 Case PROF_RECT
                     'the region is doubled in X to form the central Web profile
-                    NodesFIN.Add(New Node3D With {.X = -Bf / 2 * MyI.ConvDX, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = Bf / 2 * MyI.ConvDX, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = Bf / 2 * MyI.ConvDX, .Y = L * MyI.ConvDX})
-                    NodesFIN.Add(New Node3D With {.X = -Bf / 2 * MyI.ConvDX, .Y = L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = -Bf / 2 * MyI.ConvDX, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = Bf / 2 * MyI.ConvDX, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = Bf / 2 * MyI.ConvDX, .Y = L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = -Bf / 2 * MyI.ConvDX, .Y = L * MyI.ConvDX})
                 Case PROF_USER
-                    For Each pti As Node3D In PT
-                        NodesFIN.Add(New Node3D With {.X = pti.Z * MyI.ConvDX, .Y = pti.X * MyI.ConvDX})
+                    For Each pti As SlabReinforcement.SlabPoint In PT
+                        NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = pti.Z * MyI.ConvDX, .Y = pti.X * MyI.ConvDX})
                     Next
             End Select
             'divide as per BasePile
             'ONLY for "PROF_RECT" and for NH pile
             Dim LBase As New List(Of Double)
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.Y += LSTART
                 LBase.Add(nd.Y)
             Next
@@ -688,7 +688,7 @@ Module MOD_PileFins
                         Dim xjp1 = PileNodes(i2).X
                         'verify if found section to split is between the next profile Y and not beyond it [ID+1]
                         If Math.Round(LBase(ID), 4) <> Math.Round(xjp1, 4) Then
-                            Dim ph As New Node3D
+                            Dim ph As New SlabReinforcement.SlabPoint
                             ph.Y = L
                             'interpolate value of X along LBase(ID,ID+1)
 
@@ -700,7 +700,7 @@ Module MOD_PileFins
                 End If
             Next
             'change sign to the Y of the PT nodefin in order to be drawn according to a direct system with Down=pozitive 
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.Y *= -1
             Next
             'Mirror the NodesFIN for the else part of the user defined if
@@ -725,16 +725,16 @@ Module MOD_PileFins
         ''' Uses the same transform order as GenerateDrawNodesPileNH: squeeze X, rotate for
         ''' inclination, then translate.
         ''' </summary>
-        Function GenerateDrawNodePositionsHelicalFull(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef ANGLE_PILE_VRAD As Double, ByRef PILEZ As Double, ByRef PILEX As Double, ByRef LSTART As Double, ByRef DMAIN As Double, ByVal FIN_ROTATION_RAD As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of Node3D)
+        Function GenerateDrawNodePositionsHelicalFull(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef ANGLE_PILE_VRAD As Double, ByRef PILEZ As Double, ByRef PILEX As Double, ByRef LSTART As Double, ByRef DMAIN As Double, ByVal FIN_ROTATION_RAD As Double, Optional LOCAL_PILE_ROT_RAD As Double = 0) As List(Of SlabReinforcement.SlabPoint)
             'this sub also generate the split points of the PileNodes
-            Dim NodesFIN As List(Of Node3D)
+            Dim NodesFIN As List(Of SlabReinforcement.SlabPoint)
             NodesFIN = GenerateDrawNodePositionsHelical(LEXT, Dext, MyI, LSTART, DMAIN)
             If NodesFIN Is Nothing Then Return NodesFIN
             'Finally use the shifting and rotation point, if any
             If (FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD) <> 0 Then
                 'rotation 
                 If FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD <> 0 Then
-                    For Each nd As Node3D In NodesFIN
+                    For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                         nd.X *= Math.Cos(FIN_ROTATION_RAD + LOCAL_PILE_ROT_RAD)
                     Next
                 End If
@@ -747,7 +747,7 @@ Module MOD_PileFins
                 Mod_Math.Rotate_CoordinatesMult(NodesFIN, sx, sy, ANGLE_ROT)
             End If
             'shift by PileX, PileZ
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.X += PILEX
                 nd.Y += PILEZ
             Next
@@ -758,33 +758,33 @@ Module MOD_PileFins
         ''' Builds the helical plate outline with Y already negative downward and shifted by LSTART,
         ''' so no later flip is needed.
         ''' </summary>
-        Function GenerateDrawNodePositionsHelical(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef LSTART As Double, ByRef Dmain As Double) As List(Of Node3D)
-            Dim NodesFIN As New List(Of Node3D)
+        Function GenerateDrawNodePositionsHelical(ByRef LEXT As Double, ByRef Dext As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef LSTART As Double, ByRef Dmain As Double) As List(Of SlabReinforcement.SlabPoint)
+            Dim NodesFIN As New List(Of SlabReinforcement.SlabPoint)
 
             Select Case PROFILE_TYPE
                 Case PROF_RECT
-                    NodesFIN.Add(New Node3D With {.X = 0, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = D * MyI.ConvDX, .Y = 0})
-                    NodesFIN.Add(New Node3D With {.X = D * MyI.ConvDX, .Y = -L * MyI.ConvDX})
-                    NodesFIN.Add(New Node3D With {.X = 0, .Y = -L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = D * MyI.ConvDX, .Y = 0})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = D * MyI.ConvDX, .Y = -L * MyI.ConvDX})
+                    NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = -L * MyI.ConvDX})
                 Case PROF_USER
                     If PT.Count <= 1 Then Return Nothing
-                    If PT(0).Z > 0 Then NodesFIN.Add(New Node3D With {.X = 0, .Y = -PT(0).X * MyI.ConvDX})
-                    For Each pti As Node3D In PT
-                        NodesFIN.Add(New Node3D With {.X = pti.Z * MyI.ConvDX, .Y = -pti.X * MyI.ConvDX})
+                    If PT(0).Z > 0 Then NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = 0, .Y = -PT(0).X * MyI.ConvDX})
+                    For Each pti As SlabReinforcement.SlabPoint In PT
+                        NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = pti.Z * MyI.ConvDX, .Y = -pti.X * MyI.ConvDX})
                     Next
                     Dim ENDpt As Integer = PT.Count - 1
-                    If PT(ENDpt).Z > 0 Then NodesFIN.Add(New Node3D With {.X = PT(ENDpt).Z * MyI.ConvDX, .Y = -PT(ENDpt).X * MyI.ConvDX})
+                    If PT(ENDpt).Z > 0 Then NodesFIN.Add(New SlabReinforcement.SlabPoint With {.X = PT(ENDpt).Z * MyI.ConvDX, .Y = -PT(ENDpt).X * MyI.ConvDX})
             End Select
             'shift by LSTART
-            For Each nd As Node3D In NodesFIN
+            For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                 nd.Y += -LSTART
             Next
             ' Only this path adds half the main diameter to X. The paths below return the outline
             ' without that offset.
             If LEXT <= 0 Or Dext = 0 Then
                 Dim Dmainpc As Double = Dmain * 0.5 * MyI.ConvDX
-                For Each nd As Node3D In NodesFIN
+                For Each nd As SlabReinforcement.SlabPoint In NodesFIN
                     nd.X += Dmainpc
                 Next
                 Return NodesFIN
@@ -801,7 +801,7 @@ Module MOD_PileFins
             For iH As Integer = 1 To NodesFIN.Count - 1
                 If LEXT <= Math.Abs(NodesFIN(iH).Y) Then
                     Dim DMAGAIN As Double = Mod_Math.Find_VALinBetweenX(LEXT, Math.Abs(NodesFIN(iH - 1).Y), NodesFIN(iH - 1).X, Math.Abs(NodesFIN(iH).Y), NodesFIN(iH).X)
-                    Dim ptADD As New Node3D With {.X = DMAGAIN, .Y = -LEXT}
+                    Dim ptADD As New SlabReinforcement.SlabPoint With {.X = DMAGAIN, .Y = -LEXT}
                     NodesFIN.Insert(iH, ptADD)
                     Exit For
                 End If
@@ -813,7 +813,7 @@ Module MOD_PileFins
         ''' LFINS and L are parallel: entry i of LFINS is the start of config L(i), so L needs at
         ''' least as many items. Returns the first fin whose span, ends included, holds LPOS, or -1.
         ''' </summary>
-        Shared Function ReturnFinConfigIndexAtLength(ByRef LFINS As List(Of Double), ByRef L As List(Of PileFinConfiguration), ByRef LPOS As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Integer
+        Shared Function ReturnFinConfigIndexAtLength(ByRef LFINS As List(Of Double), ByRef L As List(Of PileFinConfiguration), ByRef LPOS As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Integer
             Dim id As Integer = -1
             For Each dta As Double In LFINS
                 id += 1
@@ -868,7 +868,7 @@ Module MOD_PileFins
             D *= convDX
             L *= convDX
             'Bf is already in DX units
-            For Each nd As Node3D In PT
+            For Each nd As SlabReinforcement.SlabPoint In PT
                 nd.X *= convDX
                 nd.Y *= convDX
                 nd.Z *= convDX
@@ -877,7 +877,7 @@ Module MOD_PileFins
                 t = Math.Round(t, iRDX)
                 D = Math.Round(D, iRDX)
                 L = Math.Round(L, iRDX)
-                For Each nd As Node3D In PT
+                For Each nd As SlabReinforcement.SlabPoint In PT
                     nd.X = Math.Round(nd.X, iRDX)
                     nd.Y = Math.Round(nd.Y, iRDX)
                     nd.Z = Math.Round(nd.Z, iRDX)
@@ -889,14 +889,14 @@ Module MOD_PileFins
         ''' The first index picks the field and the second the entry. Entry 0 holds the headers, so
         ''' each field has PT.Count + 1 entries.
         ''' </summary>
-        Function GenerateUserPTtable(ByRef MyI As MODprojectInfo.ProjectInformation) As String(,)
+        Function GenerateUserPTtable(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
             Dim NitemPT As Integer = PT.Count
             Dim res(2, NitemPT) As String
             Dim cnt As Integer = 0
             res(0, cnt) = "Point"
             res(1, cnt) = "Fin size (" & MyI.UnitD & ")"
             res(2, cnt) = "Depth from start (" & MyI.UnitD & ")"
-            For Each pti As Node3D In PT
+            For Each pti As SlabReinforcement.SlabPoint In PT
                 cnt += 1
                 res(0, cnt) = cnt
                 res(1, cnt) = Math.Round(pti.X, MyI.RoundDX)
@@ -986,7 +986,7 @@ Module MOD_PileFins
         ''' names are looked up in Project3D.PileFinConfigs, and an unresolved tag shows "Not
         ''' found".
         ''' </summary>
-        Public Shared Function GenerateTable(ByRef L As List(Of PileFinArrangement), ByRef MyI As MODprojectInfo.ProjectInformation) As String(,)
+        Public Shared Function GenerateTable(ByRef L As List(Of PileFinArrangement), ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
             Dim maxIT As String = L.Count
             Dim ColWP(4, maxIT) As String
             Dim cnt As Integer = 0

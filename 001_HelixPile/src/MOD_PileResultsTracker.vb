@@ -22,40 +22,40 @@ Module MOD_PileResultsTracker
     End Sub
 
     Public Class PileResultsTracker
-        Public Torque As New TrackGraph("Installation Torque")
-        Public M As New TrackGraph("Moment")
-        Public V As New TrackGraph("Shear")
-        Public P As New TrackGraph("Axial load")
-        Public DX As New TrackGraph("Lateral displacement")
-        Public SH As New TrackGraph("Lateral soil reaction")
-        Public u As New TrackGraph("Water pressure")
-        Public tF As New TrackGraph("Shear resistance")
-        Public DY As New TrackGraph("Settlement")
+        Public Torque As New GraphRenderers.GraphSeries("Installation Torque")
+        Public M As New GraphRenderers.GraphSeries("Moment")
+        Public V As New GraphRenderers.GraphSeries("Shear")
+        Public P As New GraphRenderers.GraphSeries("Axial load")
+        Public DX As New GraphRenderers.GraphSeries("Lateral displacement")
+        Public SH As New GraphRenderers.GraphSeries("Lateral soil reaction")
+        Public u As New GraphRenderers.GraphSeries("Water pressure")
+        Public tF As New GraphRenderers.GraphSeries("Shear resistance")
+        Public DY As New GraphRenderers.GraphSeries("Settlement")
 
-        Public GEOALL As New TrackGraph("Allowable geotechnical capacity")
-        Public GEOULT As New TrackGraph("Ultimate geotechnical capacity")
-        Public tF_shaft As New TrackGraph("Shaft side shear")
+        Public GEOALL As New GraphRenderers.GraphSeries("Allowable geotechnical capacity")
+        Public GEOULT As New GraphRenderers.GraphSeries("Ultimate geotechnical capacity")
+        Public tF_shaft As New GraphRenderers.GraphSeries("Shaft side shear")
 
-        Public uWave As New TrackGraph("Wave load")
+        Public uWave As New GraphRenderers.GraphSeries("Wave load")
 
         Public Sub New()
-            M = New TrackGraph("Moment")
-            V = New TrackGraph("Shear")
-            P = New TrackGraph("Axial load")
-            DX = New TrackGraph("Lateral displacement")
-            SH = New TrackGraph("Lateral soil reaction")
-            u = New TrackGraph("Water pressure")
-            tF = New TrackGraph("Shear resistance")
-            DY = New TrackGraph("Settlement")
-            tF_shaft = New TrackGraph("Side shear")
+            M = New GraphRenderers.GraphSeries("Moment")
+            V = New GraphRenderers.GraphSeries("Shear")
+            P = New GraphRenderers.GraphSeries("Axial load")
+            DX = New GraphRenderers.GraphSeries("Lateral displacement")
+            SH = New GraphRenderers.GraphSeries("Lateral soil reaction")
+            u = New GraphRenderers.GraphSeries("Water pressure")
+            tF = New GraphRenderers.GraphSeries("Shear resistance")
+            DY = New GraphRenderers.GraphSeries("Settlement")
+            tF_shaft = New GraphRenderers.GraphSeries("Side shear")
         End Sub
 
         ''' <summary>
         ''' One soil reaction value is taken per stress point, so PYpileRES must hold at least as
         ''' many entries as Z for this stage.
         ''' </summary>
-        Public Sub SetFromHreaction(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If SH Is Nothing Then SH = New TrackGraph("Lateral soil reaction")
+        Public Sub SetFromHreaction(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+            If SH Is Nothing Then SH = New GraphRenderers.GraphSeries("Lateral soil reaction")
             If SH.MyDetect Is Nothing Then SH.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV(UB) As Double
@@ -69,8 +69,8 @@ Module MOD_PileResultsTracker
         ''' Each element carries a top and a bottom moment, which are passed as two separate series
         ''' at the same stress points.
         ''' </summary>
-        Public Sub SetFromMoment(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If M Is Nothing Then M = New TrackGraph("Moment")
+        Public Sub SetFromMoment(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+            If M Is Nothing Then M = New GraphRenderers.GraphSeries("Moment")
             If M.MyDetect Is Nothing Then M.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double
@@ -86,8 +86,8 @@ Module MOD_PileResultsTracker
         ''' Each element carries a top and a bottom shear, which are passed as two separate series
         ''' just as for the moment.
         ''' </summary>
-        Public Sub SetFromShear(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If V Is Nothing Then V = New TrackGraph("Shear")
+        Public Sub SetFromShear(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+            If V Is Nothing Then V = New GraphRenderers.GraphSeries("Shear")
             If V.MyDetect Is Nothing Then V.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double
@@ -99,8 +99,8 @@ Module MOD_PileResultsTracker
             V.SetFromRotatedGraph(V.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1, tempV2)
         End Sub
 
-        Public Sub SetFromDX(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If DX Is Nothing Then DX = New TrackGraph("Shear")
+        Public Sub SetFromDX(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+            If DX Is Nothing Then DX = New GraphRenderers.GraphSeries("Shear")
             If DX.MyDetect Is Nothing Then DX.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV(UB) As Double
@@ -115,8 +115,8 @@ Module MOD_PileResultsTracker
         ''' point is plotted at 7. IsTension picks the tension or the compression capacity curve,
         ''' and both use the same depth axis.
         ''' </summary>
-        Public Sub SetFromGEOALL(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphSetting, ByRef IsTension As Boolean)
-            If GEOALL Is Nothing Then GEOALL = New TrackGraph("Allowable geotechnical capacity")
+        Public Sub SetFromGEOALL(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef IsTension As Boolean)
+            If GEOALL Is Nothing Then GEOALL = New GraphRenderers.GraphSeries("Allowable geotechnical capacity")
             If GEOALL.MyDetect Is Nothing Then GEOALL.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.Zdepth.GetUpperBound(0)
             Dim tempPOINT(N), tempDepth(N) As Double
@@ -138,8 +138,8 @@ Module MOD_PileResultsTracker
         ''' Same depth convention as the allowable curve, but it reads the ultimate tension or
         ''' compression capacity.
         ''' </summary>
-        Public Sub SetFromGEOULT(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphSetting, ByRef IsTension As Boolean)
-            If GEOULT Is Nothing Then GEOALL = New TrackGraph("Ultimate geotechnical capacity")
+        Public Sub SetFromGEOULT(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef IsTension As Boolean)
+            If GEOULT Is Nothing Then GEOALL = New GraphRenderers.GraphSeries("Ultimate geotechnical capacity")
             If GEOULT.MyDetect Is Nothing Then GEOALL.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.Zdepth.GetUpperBound(0)
             Dim tempPOINT(N), tempDepth(N) As Double
@@ -161,8 +161,8 @@ Module MOD_PileResultsTracker
         ''' Torque points use their own depth array Ztorque, measured from MyP.Z as for the capacity
         ''' curves.
         ''' </summary>
-        Public Sub SetFromTorque(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphSetting)
-            If Torque Is Nothing Then Torque = New TrackGraph("Installation torque")
+        Public Sub SetFromTorque(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphDrawing2.GraphSettings)
+            If Torque Is Nothing Then Torque = New GraphRenderers.GraphSeries("Installation torque")
             If Torque.MyDetect Is Nothing Then Torque.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.Ztorque.GetUpperBound(0)
             Dim tempP(N), tempZ(N) As Double
@@ -178,8 +178,8 @@ Module MOD_PileResultsTracker
         ''' from the stress points. Settlement y is negated so that it is plotted downward: y = 0.02
         ''' goes in at -0.02.
         ''' </summary>
-        Public Sub SetFromDY(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphSetting)
-            If DY Is Nothing Then Torque = New TrackGraph("Settlement")
+        Public Sub SetFromDY(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphDrawing2.GraphSettings)
+            If DY Is Nothing Then Torque = New GraphRenderers.GraphSeries("Settlement")
             If DY.MyDetect Is Nothing Then DY.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.PYresponse(MyN).P.GetUpperBound(0)
             Dim tempP(N), tempZ(N) As Double
@@ -194,8 +194,8 @@ Module MOD_PileResultsTracker
         ''' The same shaft value is passed as both the top and the bottom series, so the two-series
         ''' form of the rotated graph gets identical values at each point.
         ''' </summary>
-        Public Sub SetFromSideShear(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If tF_shaft Is Nothing Then tF_shaft = New TrackGraph("Side shear")
+        Public Sub SetFromSideShear(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+            If tF_shaft Is Nothing Then tF_shaft = New GraphRenderers.GraphSeries("Side shear")
             If tF_shaft.MyDetect Is Nothing Then tF_shaft.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double
@@ -207,8 +207,8 @@ Module MOD_PileResultsTracker
             tF_shaft.SetFromRotatedGraph(tF_shaft.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1, tempV2)
         End Sub
 
-        Public Sub SetFromUwave(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If SH Is Nothing Then SH = New TrackGraph("Wave load")
+        Public Sub SetFromUwave(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+            If SH Is Nothing Then SH = New GraphRenderers.GraphSeries("Wave load")
             If SH.MyDetect Is Nothing Then SH.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double
@@ -218,8 +218,8 @@ Module MOD_PileResultsTracker
             SH.SetFromRotatedGraph(SH.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1)
         End Sub
 
-        Public Sub SetFromUFlow(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
-            If SH Is Nothing Then SH = New TrackGraph("Flow load")
+        Public Sub SetFromUFlow(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphDrawing2.GraphSettings, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+            If SH Is Nothing Then SH = New GraphRenderers.GraphSeries("Flow load")
             If SH.MyDetect Is Nothing Then SH.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
             Dim tempV1(UB) As Double

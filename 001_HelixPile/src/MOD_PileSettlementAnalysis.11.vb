@@ -7,9 +7,9 @@ Partial Module MOD_PileSettlementAnalysis
         ''' fills pore pressure, effective and total vertical stress, soil, OCR, friction, cohesion
         ''' and bond at each point.
         ''' </summary>
-        Public Sub SetStressPointBasicProperties(ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring, ByVal nF As Integer,
+        Public Sub SetStressPointBasicProperties(ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer,
                                            ByRef MyU As Integer,
-                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection,
+                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
                                            ByRef UseSoilBonds As Boolean,
                                            ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                            ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal ishelical As Boolean, ByRef HP As MOD_Helical.Helical_Pile, ByRef HRES As MOD_HelicalPileResults.HelicalPileResults,
@@ -94,7 +94,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     'new 3/21/2003
                     STRP.N60_NotDepthCorrected(i) = -1 '3.17.2003 !!! 
-                    STRP.MyXML(i) = New MOD_XmlResults.MyXML_Result
+                    STRP.MyXML(i) = New FormulaFormatting.FractionBuilder
 
                     'DET_WATER_AND_EFF_VERTICAL STRESS
                     'w density of water
@@ -187,9 +187,9 @@ Partial Module MOD_PileSettlementAnalysis
         ''' material 1, c is replaced and fr set to 0 by the method chosen in
         ''' HA.DrilledPile_MethodSideRock.
         ''' </summary>
-        Public Sub DrilledPile_AdjustSideForBonds(ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring, ByVal nF As Integer,
+        Public Sub DrilledPile_AdjustSideForBonds(ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring, ByVal nF As Integer,
                                            ByRef MyU As Integer,
-                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection,
+                                           ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
                                            ByRef UseSoilBonds As Boolean,
                                            ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                            ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile)
@@ -270,7 +270,7 @@ Partial Module MOD_PileSettlementAnalysis
                                     ' during the lookup keeps the default.
                                     Dim concreteFc As Double = Concrete(0).Fc
                                     Try
-                                        Dim tempConcSection As MOD_ConcreteSections.ConcreteSection = NonHelicalSections(STRP.NHsectionID(i)).GetConcreteSection()
+                                        Dim tempConcSection As SectionModule.ConcreteSection = NonHelicalSections(STRP.NHsectionID(i)).GetConcreteSection()
                                         If tempConcSection IsNot Nothing Then
                                             concreteFc = Concrete(tempConcSection.ConcMatIndex).Fc
                                         Else
@@ -375,8 +375,8 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Needs SVeff, SL, OCR, N60 and N60_NotDepthCorrected filled first. SHeff is SVeff times
         ''' KhLat, for example 70 × 0.8 = 56.
         ''' </summary>
-        Public Sub SetStressPointSHeffect(ByVal MyN As Integer, ByVal MyB As MOD_BoringClass.Boring,
-                                    ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection,
+        Public Sub SetStressPointSHeffect(ByVal MyN As Integer, ByVal MyB As BoringHelpers.Boring,
+                                    ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection,
                                     ByRef UseSoilBonds As Boolean, ByRef UseCustomLineMode As Boolean, ByRef UseSlopeCodeB As Boolean,
                                     ByRef tempECHO As String, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal ishelical As Boolean, ByRef SPTindex As Integer, ByRef HP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef DCPindex As Integer)
             '*ADJUST LATERAL EARTH PRESSURE AT EVERY POINT ALONG PILE BASED UPON HYPERBOLCI SHAPE FUNCTION
@@ -404,7 +404,7 @@ Partial Module MOD_PileSettlementAnalysis
             If ishelical = False Then
                 ReDim EnclosedB(NonHelicalSections.Count - 1)
                 For i = 0 To NonHelicalSections.Count - 1
-                    Dim CSection As MOD_ConcreteSections.ConcreteSection
+                    Dim CSection As SectionModule.ConcreteSection
                     CSection = NonHelicalSections(i).GetConcreteSection()
                     If CSection IsNot Nothing Then
                         EnclosedB(i) = CSection.HasExternalCasing()

@@ -11,7 +11,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' the method description to MyXL. It overwrites c and fr at a point when rock is detected
         ''' or soil bonds are used.
         ''' </summary>
-        Public Sub SetStressPointDesignShearNH(ByRef MyN As Integer, ByRef STRP As HelixPile.MOD_HelicalPileResults.StressPoint, ByRef UseSoilBonds As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef HA As HelixPile.MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As MOD_Helical.Helical_Anchor, ByRef MyXL As MyXML_Result, ByRef HP As MOD_Helical.Helical_Pile)
+        Public Sub SetStressPointDesignShearNH(ByRef MyN As Integer, ByRef STRP As HelixPile.MOD_HelicalPileResults.StressPoint, ByRef UseSoilBonds As Boolean, ByRef DS As MOD_DesignSection.DesignSection, ByRef HA As HelixPile.MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As MOD_Helical.Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As MOD_Helical.Helical_Pile)
 
             Dim QLimitAdjust, FR As Double
 
@@ -324,7 +324,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Select Case HA.LimitShaftResistanceMode
                 Case 1 'Micropiles
-                    Dim GenInfo As MODprojectInfo.ProjectInformation
+                    Dim GenInfo As ProjectInfoHelper.ProjectInfo2
                     GenInfo = GeneralInfo()
                     QLimitAdjust = MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS.FHWA_1999_qsMaxSands(GenInfo)
                     For a2 = 0 To STRP.tf_shaft.GetUpperBound(0)

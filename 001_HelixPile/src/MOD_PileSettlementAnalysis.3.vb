@@ -23,7 +23,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="MySoils"></param>
         ''' <remarks></remarks>
         Public Sub CalculateCapacities_NH(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
-                                ByRef MySoils As List(Of Soil), ByRef MyXL As MyXML_Result, ByRef HA As Helical_Analysis_Settings,
+                                ByRef MySoils As List(Of Soil), ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As Helical_Analysis_Settings,
                                 ByRef SP As Helical_Pile,
                                 ByRef RES As HelicalPileResults,
                                 ByRef OptionLimitSVEtoTopOfPile As Boolean,
@@ -32,7 +32,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' A stage that is not active only gets ResultsExist cleared. The tip soil, the FS
             ' values, their report lines and the mesh count are still worked out beforehand.
             Dim MyTB As Tieback
-            Dim SoilsToUseNeg As New General_SoilCode
+            Dim SoilsToUseNeg As New SoilCodeDefaults.SoilCodeSet
             Dim SC = SoilsToUseNeg
             Dim FS_Side, FS_Bearing As Double
             Dim PHI_DES As Double = 1.0
@@ -209,7 +209,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <param name="MySoils"></param>
         ''' <remarks></remarks>
         Public Sub CalculateCapacities_StoneColumn(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
-                                ByRef MySoils As List(Of Soil), ByRef MyXL As MyXML_Result, ByRef HA As Helical_Analysis_Settings,
+                                ByRef MySoils As List(Of Soil), ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As Helical_Analysis_Settings,
                                 ByRef SP As Helical_Pile,
                                 ByRef RES As HelicalPileResults,
                                 ByRef OptionLimitSVEtoTopOfPile As Boolean,
@@ -219,7 +219,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' pile length, column settlement runs on the stress points, and the capacities are
             ' taken from the geotechnical side only.
             Dim MyTB As Tieback
-            Dim SoilsToUseNeg As New General_SoilCode
+            Dim SoilsToUseNeg As New SoilCodeDefaults.SoilCodeSet
             Dim SC = SoilsToUseNeg
             Dim FS_Side, FS_Bearing As Double
             Dim PHI_DES As Double = 1.0

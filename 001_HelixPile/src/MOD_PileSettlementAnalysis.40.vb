@@ -24,10 +24,10 @@ Partial Module MOD_PileSettlementAnalysis
                                                  ByRef bentid As NodeLORNETIA, ByRef LatAnalysisType As Integer, OptRecalcCap As Boolean,
                                                  ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As List(Of MOD_Footings.FootingPile),
                                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
-                                                 ByRef MyAxLoads As List(Of MOD_LoadGroup.LoadGroup),
+                                                 ByRef MyAxLoads As List(Of Loads.LoadGroup),
                                                  ByRef MyLoadsTrap As List(Of MOD_DesignSection.TrapLoadGroup),
-                                                 ByRef Pred() As MOD_PYred.PYred, ByRef PRedAxial() As MOD_PYred.PYred, ByRef PRedAxialBearing() As MOD_PYred.PYred,
-                                                 ByRef Predxx() As MOD_PYred.PYred, ByRef Predyy() As MOD_PYred.PYred,
+                                                 ByRef Pred() As LoadAnalysis.LoadSeries, ByRef PRedAxial() As LoadAnalysis.LoadSeries, ByRef PRedAxialBearing() As LoadAnalysis.LoadSeries,
+                                                 ByRef Predxx() As LoadAnalysis.LoadSeries, ByRef Predyy() As LoadAnalysis.LoadSeries,
                                                  ByRef PYraftC As MOD_HelicalPileResults.PYresponse,
                                                  ByRef MySoils As List(Of MODsoils.Soil),
                                                  ByRef tempFTC As MOD_FootingSettlements.FootingSettlementCalculator, ByRef DQ As Double, ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, ByRef qExpCorrectionMethod As Integer, ByRef foundationid As Integer,
@@ -50,7 +50,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             Dim eqX As Double, eqY As Double, eqZ As Double  'user seismic codes
-            Dim EqCode As New MOD_SoilCodes.General_SoilCode
+            Dim EqCode As New SoilCodeDefaults.SoilCodeSet
             MOD_SoilCodes.Reset_SoilCode(EqCode)
             DS.Return_TempUserCode(iST, DS.Return_UserCodeIndex, EqCode)
             eqX = DS.Return_EQx(iST, EqCode)
@@ -73,7 +73,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim XL As Double = SP(i).MyPile.MyPile.X
                 Dim pIP As Point = SP(i).MyPile.MyPile.PileSurfaceIntersect(iST, DS)
                 XL = pIP.X
-                Dim MyBoring As MOD_BoringClass.Boring
+                Dim MyBoring As BoringHelpers.Boring
                 MyBoring = DS.BoringAtX(XL, iST, MySoils)
                 Dim anchorIndex As Integer
                 anchorIndex = SP(i).MyPile.MyPile.Index
@@ -280,7 +280,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' In loading mode 1 the area loads are recalculated for every stage before they are
             ' passed to the cap.
             If F.LoadingMode = 1 Then
-                For Each area As MOD_LoadGroup.LoadGroup In F.MyLoads
+                For Each area As Loads.LoadGroup In F.MyLoads
                     area.CalculateAllLoadsAllStages(DS)
                 Next
             End If
@@ -450,7 +450,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Returns nStages + 1 factors, one for each stage from 0 through nStages inclusive.
         ''' </summary>
-        Public Function GenerateLateralInteractionListForPilesAllStages(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As List(Of Double)
+        Public Function GenerateLateralInteractionListForPilesAllStages(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As List(Of Double)
 
             Dim Myout As New List(Of Double)
 
@@ -470,7 +470,7 @@ Partial Module MOD_PileSettlementAnalysis
             Return Myout
         End Function
 
-        Public Function GenerateLateralInteractionFactorForPilesAtStage(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
+        Public Function GenerateLateralInteractionFactorForPilesAtStage(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
             Dim iST As Integer
 
@@ -496,7 +496,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             'get interaction factor from table
 
-            Return New MOD_FootingCalculator.FootingCalculator().CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile,
+            Return New FootingPileAnalysis.PileGroupLoadCalculator().CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile,
                                                                      F.Piles,
                                                                      iPile,
                                                                      Rot,

@@ -4,7 +4,7 @@ Partial Module MOD_PileSettlementAnalysis
             Return Math.Sqrt((STRP.X(i2) - STRP.X(i1)) ^ 2 + (STRP.Y(i2) - STRP.Y(i1)) ^ 2 + (STRP.Z(i2) - STRP.Z(i1)) ^ 2)
         End Function
         '-------------------------------------------------------------------------------------------
-        Public Shared Function ClearDistanceBetweenPilesForWaterFlow(ByRef SP As MOD_Helical.Helical_Pile, ByRef iSP As Integer, ByRef L As List(Of MOD_Footings.FootingPile), ByRef MyI As MODprojectInfo.ProjectInformation, ByRef flowDirectionRAD As Double) As Double
+        Public Shared Function ClearDistanceBetweenPilesForWaterFlow(ByRef SP As MOD_Helical.Helical_Pile, ByRef iSP As Integer, ByRef L As List(Of MOD_Footings.FootingPile), ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef flowDirectionRAD As Double) As Double
             ' For each other pile in L, take its projection point on the flow line through SP.
             ' Only piles whose projection lands within one basic diameter of SP count. The
             ' result is the smallest distance from such a pile to its projection point.
@@ -42,7 +42,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
         End Function
         '---------------------------------------------------------------
-        Sub CalculateSupportCapacityDepthAnalysis(ByRef tempSoils As List(Of MODsoils.Soil), ByRef SP As MOD_Helical.Helical_Pile, ByRef DepthMax As Double, ByRef DSTEP As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef DS1 As MOD_DesignSection.DesignSection, ByRef MyAxLoads As MOD_LoadGroup.LoadGroup, ByRef OptionLimitSVEtoTopOfPile As Boolean, ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup, OptIncludeExternalRC As Boolean)
+        Sub CalculateSupportCapacityDepthAnalysis(ByRef tempSoils As List(Of MODsoils.Soil), ByRef SP As MOD_Helical.Helical_Pile, ByRef DepthMax As Double, ByRef DSTEP As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef DS1 As MOD_DesignSection.DesignSection, ByRef MyAxLoads As Loads.LoadGroup, ByRef OptionLimitSVEtoTopOfPile As Boolean, ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup, OptIncludeExternalRC As Boolean)
             'we run depth analysis: z=SP.lfree, z+DS, z+2*DS = Depthmax
             'final depth will be DepthMax to count for all plates (if DS>0)
             Dim imx As Integer
@@ -57,7 +57,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim t_MIN As Double
             Dim P0 As Double
             Dim iBoring As Integer
-            Dim MYRES() As MOD_XmlResults.MyXML_Result 'handling only
+            Dim MYRES() As FormulaFormatting.FractionBuilder 'handling only
             ' The sweep overwrites SP.Lfix, and it is not restored at the end. It holds the
             ' accepted depth, or the last depth tried if none passes.
             lfreeORG = SP.Lfree

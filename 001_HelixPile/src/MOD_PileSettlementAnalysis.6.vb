@@ -9,7 +9,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         ''' <param name="DepthMax">This is the depth at which the calculation will be stopped by the program.</param>
         Public Sub CalculateSupportCapacityDepthAnalysisNH(ByRef tempSoils As List(Of MODsoils.Soil), ByRef SP As MOD_Helical.Helical_Pile, ByRef DepthMax As Double, ByRef DSTEP As Double, ByRef RES As MOD_HelicalPileResults.HelicalPileResults, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), _
-   ByRef DS1 As MOD_DesignSection.DesignSection, ByRef MyAxLoads As MOD_LoadGroup.LoadGroup, ByRef OptionLimitSVEtopOfPile As Boolean, ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup)
+   ByRef DS1 As MOD_DesignSection.DesignSection, ByRef MyAxLoads As Loads.LoadGroup, ByRef OptionLimitSVEtopOfPile As Boolean, ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup)
 
             Dim nmax As Integer = RES.IsActive.GetUpperBound(0)
             ' This is a snapshot of the untrimmed sections. Every trim starts from this list
@@ -32,7 +32,7 @@ Partial Module MOD_PileSettlementAnalysis
             RES.FdepthCOMP_ULT = Nothing
             RES.FdepthTEN = Nothing
             RES.Zdepth = Nothing
-            Dim MyXML(SP.IsActive.GetUpperBound(0)) As MOD_XmlResults.MyXML_Result
+            Dim MyXML(SP.IsActive.GetUpperBound(0)) As FormulaFormatting.FractionBuilder
             Dim c As Integer = -1
 
             Dim Pweights() As Double
@@ -454,13 +454,13 @@ Partial Module MOD_PileSettlementAnalysis
                 If MyN1 < 0 Then
                     'all stages
                     For stage As Integer = 0 To DS1.GetNumberOfStages()
-                        Dim stageCode As New MOD_SoilCodes.General_SoilCode
+                        Dim stageCode As New SoilCodeDefaults.SoilCodeSet
                         DS1.Return_TempUserCode(stage, stageCode)
                         trapComp = Math.Max(MyTrapLoads.ReturnTrapezoidalLoadAxial(stage, False, stageCode.S(0)), trapComp)
                         trapTen = Math.Min(MyTrapLoads.ReturnTrapezoidalLoadAxial(stage, True, stageCode.S(0)), trapTen)
                     Next
                 Else
-                    Dim stageCode As New MOD_SoilCodes.General_SoilCode
+                    Dim stageCode As New SoilCodeDefaults.SoilCodeSet
                     DS1.Return_TempUserCode(MyN1, stageCode)
                     trapComp = Math.Max(MyTrapLoads.ReturnTrapezoidalLoadAxial(MyN1, False, stageCode.S(0)), trapComp)
                     trapTen = Math.Min(MyTrapLoads.ReturnTrapezoidalLoadAxial(MyN1, True, stageCode.S(0)), trapTen)

@@ -18,7 +18,7 @@ Module MOD_WMATA
         ''' exposed height MaxH and the horizontal limit xLIM1 of the influence zone. DR_SIDE &lt;=
         ''' 0 casts the search ray at 135 degrees, otherwise at 45 degrees.
         ''' </summary>
-        Public Shared Function FindMaxElevationWithinInfluenceLine(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef MyI As ProjectInformation, ByRef MaxH As Double, ByRef xLIM1 As Double, ByRef P3 As Project3D_Deep) As Double
+        Public Shared Function FindMaxElevationWithinInfluenceLine(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MaxH As Double, ByRef xLIM1 As Double, ByRef P3 As Project3D_Deep) As Double
             Dim Ysur As Double = Y_Surface(MyW.x, ST)
             ' Clamping to the surface keeps MaxH at zero, never negative, when the wall bottom
             ' lies above ground.
@@ -274,17 +274,17 @@ Module MOD_WMATA
 
 
         'TESTED
-        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
 
             ' Builds the default influence zone, then delegates.
             Dim YLIM1 As Double
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             A3 = SetInflunceZoneAsSlidingSurface(MyN, ST, MyW, DR_SIDE, DS, YLIM1, P3)
 
             Call CalculateStripSurcharge(S, MyN, DR_SIDE, ST, MyW, DS, tempUserCode, SoilCaseIndx, UseStandardFactorB, StandardFactor, LF, A3, P3)
 
         End Sub
-        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlidingSurface, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As Project3D_Deep)
 
             Dim ITOP As Integer
             Dim y3Dmin, y3Dmax As Double
@@ -322,16 +322,16 @@ Module MOD_WMATA
 
 
         'tested
-        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
 
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim YLIM1 As Double
             A3 = SetInflunceZoneAsSlidingSurface(MyN, ST, MyW, DR_SIDE, DS, YLIM1, P3)
             Call CalculateLineLoad(S, MyN, DR_SIDE, ST, MyW, DS, tempUserCode, SoilCaseIndx, UseStandardFactorB, StandardFactor, LF, A3, P3)
 
         End Sub
 
-        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlidingSurface, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As Project3D_Deep)
 
             Dim ITOP As Integer
             If S.IsOnWall Then Exit Sub
@@ -339,7 +339,7 @@ Module MOD_WMATA
             Dim XX As Double = MyW.x
 
             Dim DQy As Double
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             ' Qy_LineLoad runs on the copy A3, and the total is read back from A3.
             inS.Copy(inS, A3)
             inS.CopySlices(inS, A3)
@@ -359,9 +359,9 @@ Module MOD_WMATA
 
         End Sub
 
-        Public Shared Sub CalculateFootingLoad(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef y3Dmin As Double, ByRef y3Dmax As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateFootingLoad(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef y3Dmin As Double, ByRef y3Dmax As Double, ByRef P3 As Project3D_Deep)
 
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim YLIM1 As Double
             A3 = SetInflunceZoneAsSlidingSurface(MyN, ST, MyW, DR_SIDE, DS, YLIM1, P3)
             ' DQy is the footing load inside the slice, already multiplied by LF.
@@ -405,9 +405,9 @@ Module MOD_WMATA
         ''' base drops DelSlice below the surface at the wall. xmax is also returned through
         ''' XlimSearch.
         ''' </summary>
-        Public Shared Function SetInflunceZoneAsSlidingSurface(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef XlimSearch As Double, ByRef P3 As Project3D_Deep) As SlidingSurface
+        Public Shared Function SetInflunceZoneAsSlidingSurface(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef XlimSearch As Double, ByRef P3 As Project3D_Deep) As SlopeStability2.SlopeAnalysis
 
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim MaxH, xmax As Double
 
             FindMaxElevationWithinInfluenceLine(MyN, ST, MyW, DR_SIDE, DS.ProjectInfo, MaxH, xmax, P3)

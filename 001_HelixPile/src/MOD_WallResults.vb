@@ -324,7 +324,7 @@ Module MOD_WallResults
 
         Public EI(,) As Double
 
-        Public BMSTL_Check As Beam_Check
+        Public BMSTL_Check As SteelBeamXml.BeamCheckData
         Public RT_Istem As Integer
         ''' <summary> For eatch node i bending stiffness [kN.m] </summary>
         Public WI(,) As Double
@@ -362,10 +362,10 @@ Module MOD_WallResults
         Public DXmin As Double
         Public iST_DXmax As Integer
         Public iST_DXmin As Integer
-        Public SpLI() As SoilSpring
-        Public SpLJ() As SoilSpring
-        Public SpRI() As SoilSpring
-        Public SpRJ() As SoilSpring
+        Public SpLI() As SoilMath.SoilData2
+        Public SpLJ() As SoilMath.SoilData2
+        Public SpRI() As SoilMath.SoilData2
+        Public SpRJ() As SoilMath.SoilData2
         Public EIeff(,) As Double
         Public dx(,) As Double, dz(,) As Double, dxSlave(,) As Double '//1 st index Nd goes from top tobottom exc goes from first to last
         Public an(,) As Double
@@ -399,11 +399,11 @@ Module MOD_WallResults
         Public q_overtop() As Double
         Public overTopEQ() As Integer
         Public MSE_HasLines As New List(Of Integer)
-        Public MSE_BackLine As New List(Of MOD_RT_Line.RT_Line)
-        Public MSE_BaseLine As New List(Of MOD_RT_Line.RT_Line)
+        Public MSE_BackLine As New List(Of SectionGeometry.RtLine)
+        Public MSE_BaseLine As New List(Of SectionGeometry.RtLine)
         Public MSE_HasLinesBearing As New List(Of Integer)
-        Public MSE_BackLine_Bearing As New List(Of MOD_RT_Line.RT_Line)
-        Public MSE_BaseLine_Bearing As New List(Of MOD_RT_Line.RT_Line)
+        Public MSE_BackLine_Bearing As New List(Of SectionGeometry.RtLine)
+        Public MSE_BaseLine_Bearing As New List(Of SectionGeometry.RtLine)
         Public SmoothingBoolean As Boolean = Nothing
         Public RES As New WallBeamResults
 
@@ -488,10 +488,10 @@ Module MOD_WallResults
         ''' A fresh results object for every node and stage.
         ''' </summary>
         Sub Reset_Wall_XMLresults(ByRef nD As Integer, ByRef n As Integer)
-            RES.MyXML = New MOD_XmlResults.MyXML_Result(0 To nD, 0 To n) {}
+            RES.MyXML = New FormulaFormatting.FractionBuilder(0 To nD, 0 To n) {}
             For i As Integer = 0 To nD
                 For j As Integer = 0 To n
-                    RES.MyXML(i, j) = New MOD_XmlResults.MyXML_Result
+                    RES.MyXML(i, j) = New FormulaFormatting.FractionBuilder
                 Next
             Next
         End Sub
@@ -648,7 +648,7 @@ Module MOD_WallResults
         ''' Row 0 holds the headers, and row k holds node k - 1. With no elevations, only the header
         ''' row is returned.
         ''' </summary>
-        Function GenerateEnvelopeCustomTable(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef MyI As ProjectInformation, OptPerUnitL As Boolean, OptGenUltimate As Boolean, ByRef DS As MOD_DesignSection.DesignSection) As String(,)
+        Function GenerateEnvelopeCustomTable(ByRef iST1 As Integer, ByRef iST2 As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, OptPerUnitL As Boolean, OptGenUltimate As Boolean, ByRef DS As MOD_DesignSection.DesignSection) As String(,)
             Dim Myelements As Integer = -1
             If RES.EL IsNot Nothing Then Myelements = RES.EL.GetUpperBound(0)
             Dim iTotRows As Integer = 1 + Myelements
@@ -1474,7 +1474,7 @@ hell_2:         SmoothingBoolean = False
         Public MenvPglobal() As Double, MenvNglobal() As Double
         Public VIenvGlobalP() As Double, VJenvGlobalP() As Double
         Public VIenvGlobalN() As Double, VJenvGlobalN() As Double
-        Public MyXML(,) As MyXML_Result
+        Public MyXML(,) As FormulaFormatting.FractionBuilder
         Public WallItemIndex As Integer = 0
         Function Nd() As Integer
             Return EL.GetUpperBound(0)

@@ -10,7 +10,7 @@ Partial Module MOD_WavePressures
         Public Sub GenerateWavePressureBaseValues(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection,
                                                   ByRef FT As MOD_Footings.Footing,
                                                   ByRef ELW As Double, ByRef EL_SUR As Double,
-                                               ByRef MyXML As MyXML_Result,
+                                               ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                ByRef SIDE As Integer, ByRef EL_TOP As Double, ByRef EL_MAX As Double,
                                                ByRef ELBOT As Double, ByRef p1_max As Double,
                                                ByRef p2_bot As Double, ByRef p3_lowWave As Double,
@@ -32,7 +32,7 @@ Partial Module MOD_WavePressures
             End If
             ' PTS(0) is treated as the toe and PTS(1) as the heel, so the list needs at least two
             ' points.
-            Dim PTS As List(Of Node3D) = FT.ReturnMinMaxPTSatVector(ANG)
+            Dim PTS As List(Of SlabReinforcement.SlabPoint) = FT.ReturnMinMaxPTSatVector(ANG)
             Dim YTOE As Double = Y_Surface(MyN, PTS(0).X, DS.Stages(MyN))
             Dim YHEEL As Double = Y_Surface(MyN, PTS(1).X, DS.Stages(MyN))
             ELBOT = YTOE

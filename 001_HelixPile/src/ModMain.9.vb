@@ -177,7 +177,7 @@ Partial Module ModMain
     ''' <summary>
     ''' Draws only in general demo mode. The text is centred on the middle of the MyI box.
     ''' </summary>
-    Public Sub DrawGeneralDemoModeNote(ByRef g As Graphics, ByRef MyG As MODgraphs.GraphSetting, Xo As Double, Yo As Double, ByRef MyI As MODprojectInfo.ProjectInformation)
+    Public Sub DrawGeneralDemoModeNote(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, Xo As Double, Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
         If MOD_ecense.GeneralDemoMode = False Then Exit Sub
         Dim TxtC As Color = Color.LightSlateGray
         ' An alpha of 35 out of 255 keeps the watermark faint over the drawing.
@@ -272,7 +272,7 @@ Partial Module ModMain
     Public Class CustomPressureEnvelope
 
 
-        Public Name As String = "", PT As New List(Of MODgraphs.Dpoint)
+        Public Name As String = "", PT As New List(Of GraphDrawing2.DataPoint)
         Private WallIndex As Integer
         Public Function Y(i As Integer) As Double
             Return PT(i).Y
@@ -350,7 +350,7 @@ Partial Module ModMain
         Public Sub ReadFromXML(ByRef x As Xml.XmlNodeList)
             ' PT is reset first, so a node without PT yields an empty list. Name keeps its old
             ' value if absent. The ID attribute and unknown nodes are ignored.
-            PT = New List(Of MODgraphs.Dpoint)
+            PT = New List(Of GraphDrawing2.DataPoint)
 
             For Each node As Xml.XmlNode In x
                 Select Case node.LocalName
@@ -365,7 +365,7 @@ Partial Module ModMain
         Public Function ReturnDictionaryJson() As Dictionary(Of String, Object)
             Dim D As New Dictionary(Of String, Object)
             Dim n As New List(Of Dictionary(Of String, Double))
-            For Each point As MODgraphs.Dpoint In PT
+            For Each point As GraphDrawing2.DataPoint In PT
                 Dim g As New Dictionary(Of String, Double)
                 ' The JSON keys swap the storage axes: elevation comes from Y and pressure from X.
                 ' Point order is preserved.
@@ -385,11 +385,11 @@ Partial Module ModMain
     ''' Only cohesive soils use profiles. Tags are tried in order, and the first profile that both
     ''' applies to this soil and has a value at Z wins.
     ''' </summary>
-    Public Function ReturnSuProfilePointAtEL(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of MOD_SuProfile.SuProfile)) As MOD_SuProfile.SuProfilePoint
+    Public Function ReturnSuProfilePointAtEL(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile)) As ProfileStore.ProfilePoint
         If DS.SuProfileTags.Count = 0 Then Return Nothing
         If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Return Nothing
         For Each t In DS.SuProfileTags
-            Dim uprof = MOD_SuProfile.SuProfile.ReturnFromTag(t, L)
+            Dim uprof = ProfileStore.Profile.ReturnFromTag(t, L)
             If uprof Is Nothing Then Continue For
             ' A SoilIndex of 0 applies the profile to every soil layer.
             If uprof.SoilIndex <> 0 Then
@@ -404,15 +404,15 @@ Partial Module ModMain
         Return Nothing
     End Function
 
-    Public Sub AdjustForSoilSuProfiles(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of MOD_SuProfile.SuProfile))
+    Public Sub AdjustForSoilSuProfiles(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile))
         AdjustForSoilSuProfiles(MySL, MySoilIndex, MyN, MyB, DS.SuProfileTags, Z, L)
 
     End Sub
-    Public Sub AdjustForSoilSuProfiles(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As MOD_BoringClass.Boring, ByRef SuTags As List(Of String), ByRef Z As Double, ByRef L As List(Of MOD_SuProfile.SuProfile))
+    Public Sub AdjustForSoilSuProfiles(ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef SuTags As List(Of String), ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile))
         If SuTags.Count = 0 Then Exit Sub
         If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Exit Sub
         For Each t In SuTags
-            Dim uprof = MOD_SuProfile.SuProfile.ReturnFromTag(t, L)
+            Dim uprof = ProfileStore.Profile.ReturnFromTag(t, L)
             If uprof Is Nothing Then Continue For
             If uprof.SoilIndex <> 0 Then
                 If uprof.SoilIndex <> MySoilIndex Then
@@ -428,11 +428,11 @@ Partial Module ModMain
         Next
 
     End Sub
-    Public Function ReturnSuProfiles(ByRef InitVal As Double, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of MOD_SuProfile.SuProfile), ByRef MyOCR As Double) As Double
+    Public Function ReturnSuProfiles(ByRef InitVal As Double, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef MyOCR As Double) As Double
         If DS.SuProfileTags.Count = 0 Then Return InitVal
         If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Return InitVal
         For Each t In DS.SuProfileTags
-            Dim uprof = MOD_SuProfile.SuProfile.ReturnFromTag(t, L)
+            Dim uprof = ProfileStore.Profile.ReturnFromTag(t, L)
             If uprof Is Nothing Then Continue For
             If uprof.SoilIndex <> 0 Then
                 If uprof.SoilIndex <> MySoilIndex Then
@@ -449,11 +449,11 @@ Partial Module ModMain
         Return InitVal
     End Function
 
-    Public Sub AdjustForSoilSpringSuProfiles(ByRef SP As MOD_SoilSpringDeepEX.SoilSpring, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of MOD_SuProfile.SuProfile), ByRef LF_SU As Double)
+    Public Sub AdjustForSoilSpringSuProfiles(ByRef SP As SoilMath.SoilData2, ByRef MySL As MODsoils.Soil, ByRef MySoilIndex As Integer, ByRef MyN As Integer, ByRef MyB As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef Z As Double, ByRef L As List(Of ProfileStore.Profile), ByRef LF_SU As Double)
         If DS.SuProfileTags.Count = 0 Then Exit Sub
         If MySL.SoilType <> MODsoils.DeepSoilType.COHESIVE Then Exit Sub
         For Each t In DS.SuProfileTags
-            Dim uprof = MOD_SuProfile.SuProfile.ReturnFromTag(t, L)
+            Dim uprof = ProfileStore.Profile.ReturnFromTag(t, L)
             If uprof Is Nothing Then Continue For
             If uprof.SoilIndex <> 0 Then
                 If uprof.SoilIndex <> MySoilIndex Then

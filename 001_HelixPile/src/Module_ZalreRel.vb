@@ -22,17 +22,17 @@ Partial Public Class DesignSection
     Public Nstages As Integer     'how many stages are in the design section
     Public StageCur As Integer  'what is the current stage being analyzed
     Public CalculationState As Integer '0 no calculation; 1 partially completed; 2 widely completed (not every segment); 3 completed OK; 5 completed with (internal error)
-    Public ProjectInfo As MODprojectInfo.ProjectInformation
-    Public MyInfo As MODprojectInfo.ProjectInformation
-    Public GlobalXY As MODgraphs.GraphSetting
-    Public SurfaceSettings() As MODgraphs.DataSeriesSettings 'settings to draw surfaces
-    Public WaterSettings() As MODgraphs.DataSeriesSettings 'settings to draw surfaces
-    Public LayerLineSettings() As MODgraphs.DataSeriesSettings
+    Public ProjectInfo As ProjectInfoHelper.ProjectInfo2
+    Public MyInfo As ProjectInfoHelper.ProjectInfo2
+    Public GlobalXY As GraphDrawing2.GraphSettings
+    Public SurfaceSettings() As GraphDrawing2.SeriesStyle 'settings to draw surfaces
+    Public WaterSettings() As GraphDrawing2.SeriesStyle 'settings to draw surfaces
+    Public LayerLineSettings() As GraphDrawing2.SeriesStyle
     Public Water As MODwater.GroundWater 'water profile
     Public Stages() As MOD_StageClass.Stage 'Stages to analyze
     Public UseRightWall As Boolean
     Public UseSprings As Boolean
-    Public Surfaces() As ModBorings.Surface 'Surface of soil to analyze
+    Public Surfaces() As SurfaceLineModule.LabelSeries 'Surface of soil to analyze
     Public MySteelCode As Integer           'Code used by supports (MOD_SoilCodes.GeneralCodeModes(iCode)
     Public MySupportSteelCodeALL As Integer     'Considers all loading conditions
     Public MySupportSteelCodeULT As Integer     'Considers only ultimate loading conditions
@@ -669,7 +669,7 @@ Sub GetFirstCountrySettings(ByVal CountryCase As Integer, ByRef OptModifyUnits A
 
     ' -1 skips applying a code, leaving the sections' code settings as they are.
     If SoilCase >= 0 Then
-        Dim D1 As MOD_SoilCodes.GeneralCodeMode = MOD_SoilCodes.GeneralCodeModes(SoilCase)
+        Dim D1 As SoilCodeDefaults.GeneralCodeMode = MOD_SoilCodes.GeneralCodeModes(SoilCase)
         D1.PassCodeSettings(MOD_3D_Project.DesignSections, PC, MOD_SoilCodes.GeneralCodeModes(SoilCase))
     End If
 

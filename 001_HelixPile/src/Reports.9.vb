@@ -153,11 +153,11 @@ Partial Module Reports
                     ' Drilled and driven concrete piles get no interaction diagram. Every other
                     ' non-helical section type adds one after its section table.
                     If Not (NonHelicalSections(j).SectionType = ModMain.NonHelicalAnchorSectionType.ConcreteDrilledPile Or NonHelicalSections(j).SectionType = ModMain.NonHelicalAnchorSectionType.ConcreteDrivenPile) Then
-                        Dim CDET As MOD_ConcreteDetailSection.ConcreteDetailedSection
+                        Dim CDET As SectionAnalysis.SectionState
                         ' An exception while building the envelope is swallowed, so that segment
                         ' simply has no diagram and the loop goes on.
                         Try
-                            CDET = New MOD_ConcreteDetailSection.ConcreteDetailedSection : CDET = NonHelicalSections(j).getDetailedSection
+                            CDET = New SectionAnalysis.SectionState : CDET = NonHelicalSections(j).getDetailedSection
                             SubReport.AddDetaileSectionEnvelopeToReport(REP1, CDET)
                         Catch ex As Exception
                         End Try
@@ -188,7 +188,7 @@ Partial Module Reports
         ''' <summary>
         ''' Prints one fin configuration. Any exception returns Nothing.
         ''' </summary>
-        Public Shared Function GenerateFinConfgig(ByRef o As MOD_PileFins.PileFinConfiguration, ByRef MyI As ProjectInformation) As XtraReport
+        Public Shared Function GenerateFinConfgig(ByRef o As MOD_PileFins.PileFinConfiguration, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As XtraReport
             Dim REP1 As New XtraReportBuilder
             Try
                 Call REP1.addText(0, "Fin configuration name: " & o.NAME, SECTION_TEXT_FONT)
@@ -217,7 +217,7 @@ Partial Module Reports
         ''' Renders the axial load vs moment envelope of DET as an image and appends it to REP1. An
         ''' empty GraphTitle keeps the default title.
         ''' </summary>
-        Public Shared Sub AddDetaileSectionEnvelopeToReport(ByRef REP1 As XtraReportBuilder, ByRef DET As MOD_ConcreteDetailSection.ConcreteDetailedSection, Optional GraphTitle As String = "")
+        Public Shared Sub AddDetaileSectionEnvelopeToReport(ByRef REP1 As XtraReportBuilder, ByRef DET As SectionAnalysis.SectionState, Optional GraphTitle As String = "")
             Dim graph As New correlationControl.CorrelationValuePicker
             graph.GraphControl.GraphPane.Border.IsVisible = False
             graph.GraphControl.GraphPane.Border.IsVisible = False

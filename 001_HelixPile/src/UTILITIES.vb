@@ -10,9 +10,9 @@ Module MOD_AreaLoad
         Public IsSameAllStages As Boolean
         Public IsFullAreaLoad As Boolean
         Public Load As New List(Of StageAreaLoadParameters)
-        Public Perim As New ModBorings.SurfaceLine
+        Public Perim As New SurfaceLineModule.SurfaceLine
         Public LoadIsNormal As Boolean = True
-        Public LoadVector As New MOD_RC_Slab.Node3D
+        Public LoadVector As New SlabReinforcement.SlabPoint
 
         Public Sub New()
             Me.Name = "New area load"
@@ -112,7 +112,7 @@ Module MOD_AreaLoad
             If Me.IsSameAllStages = True Then i = 0
             Return Me.Load(i).q
         End Function
-        Public Function ReturnDesignPressure(ByRef MyN As Integer, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef POS_DIR As Integer) As Double
+        Public Function ReturnDesignPressure(ByRef MyN As Integer, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef POS_DIR As Integer) As Double
             ' Only the first case, S(0), of the code's cases is used to pick the factors.
             Return CalculateStageLoad(Me.q(MyN), tempUserCode.S(0), POS_DIR)
         End Function
@@ -168,7 +168,7 @@ Module MOD_AreaLoad
                     Case "SurfaceLine"
                         ' A fresh perimeter is created, so points from an earlier read are not
                         ' kept.
-                        Me.Perim = New ModBorings.SurfaceLine
+                        Me.Perim = New SurfaceLineModule.SurfaceLine
                         Me.Perim.ReadFromXML(XMLS)
                     Case "StageAreaLoadParameters"
                         Dim l As New StageAreaLoadParameters

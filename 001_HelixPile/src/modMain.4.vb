@@ -168,20 +168,20 @@ Partial Module ModMain
                          ByVal ELW As Double,
                          ByVal u As Double,
                          ByRef MyST As MOD_StageClass.Stage,
-                         ByRef MyB As MOD_BoringClass.Boring,
+                         ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
                          ByRef MySoils As List(Of MODsoils.Soil),
                          ByRef DS As MOD_DesignSection.DesignSection,
                      ByRef IncludeFieldSurchargesB As Boolean,
                      ByRef UseCustomLines As Boolean,
-                     ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                     ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                         ByRef IncludeSlabsB As Boolean) As Double
 
         ' In custom-line mode a boring is rebuilt at X from the first layer line, using the global
         ' Project3D, and MyB is not used.
         If UseCustomLines Then
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, Project3D)
             Return SVE_BASE(MyN, X, Y, ELW, u, MyST, My_BX, AddWaterAboveY, MyU, MySoils, DS, IncludeFieldSurchargesB)
         Else
@@ -200,18 +200,18 @@ Partial Module ModMain
                          ByVal ELW As Double,
                          ByVal u As Double,
                          ByRef MyST As MOD_StageClass.Stage,
-                         ByRef MyB As MOD_BoringClass.Boring,
+                         ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
                          ByRef MySoils As List(Of MODsoils.Soil),
                          ByRef DS As MOD_DesignSection.DesignSection,
                      ByRef UseCustomLines As Boolean,
-                     ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                     ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                         ByRef IncludeSlabsB As Boolean,
                         ByRef P3 As Project3D_Deep) As Double
 
         If UseCustomLines Then
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             Return SVE_BASE(MyN, X, Y, ELW, u, MyST, My_BX, AddWaterAboveY, MyU, MySoils, DS, False)
         Else
@@ -229,19 +229,19 @@ Partial Module ModMain
                          ByVal Y As Double,
                          ByVal ELW As Double,
                          ByVal u As Double,
-                         ByRef MyB As MOD_BoringClass.Boring,
+                         ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
                          ByRef MySoils As List(Of MODsoils.Soil),
                          ByRef DS As MOD_DesignSection.DesignSection,
                          ByRef IncludeFieldSurchargesB As Boolean,
                          ByRef UseCustomLineMode As Boolean,
-                         ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                         ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                          ByRef IncludeSlabsB As Boolean,
                          ByRef P3 As Project3D_Deep) As Double
 
         If UseCustomLineMode Then
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             Try
                 Return SVE_BASE(MyN, X, Y, ELW, u, DS.Stages(MyN), My_BX, AddWaterAboveY, MyU, MySoils, DS, IncludeFieldSurchargesB)
@@ -263,7 +263,7 @@ Partial Module ModMain
                         ByVal ELW As Double,
                         ByVal u As Double,
                         ByRef MyST As MOD_StageClass.Stage,
-                        ByRef MyB As MOD_BoringClass.Boring,
+                        ByRef MyB As BoringHelpers.Boring,
                         ByVal AddWaterAboveY As Boolean, ByVal MyU As Integer,
                         ByRef MySoils As List(Of MODsoils.Soil),
                         ByRef DS As MOD_DesignSection.DesignSection,
@@ -458,9 +458,9 @@ Partial Module ModMain
                               ByRef X As Double,
                               ByRef Z As Double,
                               ByRef DS As MOD_DesignSection.DesignSection,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
-                              ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                              ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                               ByRef UseCustomLineMode As Boolean,
                               ByRef UseSlopeCodeB As Boolean,
@@ -472,7 +472,7 @@ Partial Module ModMain
         If Not UseCustomLineMode Then
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, DS, MyB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, DS, My_BX, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB)
         End If
@@ -505,9 +505,9 @@ Partial Module ModMain
                               ByVal X As Double,
                               ByVal Z As Double,
                               ByRef MyST As MOD_StageClass.Stage,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
-                              ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                              ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef UseCustomLineMode As Boolean,
@@ -520,7 +520,7 @@ Partial Module ModMain
         If Not UseCustomLineMode Then
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, MyST, MyB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, DS.SuProfileTags)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, MyST, My_BX, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, DS.SuProfileTags)
         End If
@@ -546,9 +546,9 @@ Partial Module ModMain
                               ByRef X As Double,
                               ByRef Z As Double,
                               ByRef MyST As MOD_StageClass.Stage,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
-                              ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                              ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef UseCustomLineMode As Boolean,
@@ -564,7 +564,7 @@ Partial Module ModMain
                               ByVal X As Double,
                               ByVal Z As Double,
                               ByRef MyST As MOD_StageClass.Stage,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef UseCustomLineMode As Boolean) As Integer
 
@@ -572,7 +572,7 @@ Partial Module ModMain
         If Not UseCustomLineMode Then
             tempID = soilIDAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, Project3D.Soils, Project3D)
             tempID = soilIDAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
         End If
@@ -583,7 +583,7 @@ Partial Module ModMain
     Public Function LayerAt_XYZ_Simple(ByVal MyN As Integer,
                                        ByVal X As Double,
                                        ByVal Z As Double,
-                                       ByRef MyB As MOD_BoringClass.Boring,
+                                       ByRef MyB As BoringHelpers.Boring,
                                        ByRef DS As MOD_DesignSection.DesignSection) As Integer
 
         ' Custom-line mode is taken from DS.
@@ -595,7 +595,7 @@ Partial Module ModMain
                                   ByVal X As Double,
                                   ByVal Z As Double,
                                   ByRef MyST As MOD_StageClass.Stage,
-                                  ByRef MyB As MOD_BoringClass.Boring,
+                                  ByRef MyB As BoringHelpers.Boring,
                                   ByRef DS As MOD_DesignSection.DesignSection,
                                   ByRef UseCustomLineMode As Boolean) As Integer
 
@@ -603,7 +603,7 @@ Partial Module ModMain
         If Not UseCustomLineMode Then
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, Project3D.Soils, Project3D)
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
         End If
@@ -615,7 +615,7 @@ Partial Module ModMain
                                   ByVal X As Double,
                                   ByVal Z As Double,
                                   ByRef MyST As MOD_StageClass.Stage,
-                                  ByRef MyB As MOD_BoringClass.Boring,
+                                  ByRef MyB As BoringHelpers.Boring,
                                   ByRef DS As MOD_DesignSection.DesignSection,
                                   ByRef UseCustomLineMode As Boolean) As Integer
 
@@ -626,7 +626,7 @@ Partial Module ModMain
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
             If tempLayerIndex >= 0 Then tempOCR = MyB.OCR(tempLayerIndex)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, Project3D.Soils, Project3D)
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
             If tempLayerIndex >= 0 Then tempOCR = My_BX.OCR(tempLayerIndex)
@@ -641,9 +641,9 @@ Partial Module ModMain
                               ByRef X As Double,
                               ByRef Z As Double,
                               ByRef DS As MOD_DesignSection.DesignSection,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
-                              ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                              ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                                 ByRef UseSlopeSearchCode As Boolean,
                                  ByRef UseSoilNailMassB As Boolean) As MODsoils.Soil

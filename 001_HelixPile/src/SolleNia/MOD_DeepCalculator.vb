@@ -13,7 +13,7 @@ Partial Module MOD_DeepCalculator
         ''' part of the footing path. A failure at one point does not stop the others.
         ''' </summary>
         Public Shared Sub WaveCalculationsFootingSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep,
-                                                           ByRef tempUserCode As General_SoilCode, ByRef UseStandardFactor As Boolean, ByRef StandardFactor As Double)
+                                                           ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef UseStandardFactor As Boolean, ByRef StandardFactor As Double)
 
             If F.SideWalls.Count = 0 Then Return
 
@@ -128,7 +128,7 @@ Partial Module MOD_DeepCalculator
         ''' Same exposure test as the wave case, but it feeds ASCE 7 flood pressures, using a shape
         ''' code and a width derived from the footing.
         ''' </summary>
-        Public Shared Sub FlowCalculationsFooringSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As General_SoilCode,
+        Public Shared Sub FlowCalculationsFooringSideWalls(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                            ByRef UseStandardFactor As Boolean, ByRef StandardFactor As Double)
 
             If F.SideWalls.Count = 0 Then Return
@@ -557,7 +557,7 @@ Partial Module MOD_DeepCalculator
         ''' Returns the wall result nearest in plan to n, or Nothing when there are no walls or
         ''' results. With `&lt;=`, a later result wins a tie.
         ''' </summary>
-        Public Shared Function ReturnClosestWallResultToNode3D(ByRef n As Node3D, ByRef F As MOD_Footings.Footing) As WallResults
+        Public Shared Function ReturnClosestWallResultToNode3D(ByRef n As SlabReinforcement.SlabPoint, ByRef F As MOD_Footings.Footing) As WallResults
             If F.SideWalls Is Nothing Then Return Nothing
             If F.SideWalls.Count = 0 Then Return Nothing
 
@@ -592,7 +592,7 @@ Partial Module MOD_DeepCalculator
         ''' Builds one type 28 load between n1 and n2 with one entry per IsActive stage. Stages
         ''' without values keep default parameters. Returns Nothing if no stage has uplift.
         ''' </summary>
-        Public Shared Function GenerateUpliftLinearWaveLoad(ByRef w1 As WallResults, ByRef w2 As WallResults, ByRef n1 As Node3D, ByRef n2 As Node3D, ByRef IsActive() As Boolean) As Object
+        Public Shared Function GenerateUpliftLinearWaveLoad(ByRef w1 As WallResults, ByRef w2 As WallResults, ByRef n1 As SlabReinforcement.SlabPoint, ByRef n2 As SlabReinforcement.SlabPoint, ByRef IsActive() As Boolean) As Object
             Dim NewLL As New LinearLoad
 
             NewLL.ForceType = 0
