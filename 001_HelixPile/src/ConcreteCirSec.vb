@@ -26,9 +26,9 @@ Friend Class ConcreteCirSec
     Public sh As Double
 
     Friend SectionConcreteSection As ConcreteSection
-    Friend DetailedSection As ConcreteDetailedSection
+    Friend DetailedSection As SectionAnalysis.SectionState
     Friend SectionConcreteSectionYY As ConcreteSection
-    Friend DetailedSectionYY As ConcreteDetailedSection
+    Friend DetailedSectionYY As SectionAnalysis.SectionState
 
     Public hasUserDefinedReinforcement As Boolean
     Public UserRebars As New List(Of ReinforcementLayer)
@@ -533,7 +533,7 @@ Friend Class ConcreteCirSec
         ' RStop is resized to one set here. RSbot(0) is not allocated here and must already exist
         ' in the new ConcreteSection.
         ReDim SectionConcreteSection.RStop(0)
-        SectionConcreteSection.RStop(0) = New ReinforcementSet
+        SectionConcreteSection.RStop(0) = New SectionModule.RebarGroup
         SectionConcreteSection.RStop(0).R.D = Math.Sqrt((4 * Along) / Math.PI)
         SectionConcreteSection.RStop(0).R.Name = nameLong
         SectionConcreteSection.RStop(0).R.Ast = Along
@@ -691,7 +691,7 @@ Friend Class ConcreteCirSec
     ''' </summary>
     Public Sub ParametrizationConcreteDetailedSection(ByVal ConcCodeIndex As Object)
 
-        DetailedSection = New ConcreteDetailedSection
+        DetailedSection = New SectionAnalysis.SectionState
         Dim PHIc As Double
         Dim NSteels As Boolean
         PHIc = GFRP_DesignCode.Return_PHI_MAT(True, True)
@@ -707,7 +707,7 @@ Friend Class ConcreteCirSec
         SectionConcreteSectionYY.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
 
         SectionConcreteSectionYY.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
-        DetailedSectionYY = New ConcreteDetailedSection
+        DetailedSectionYY = New SectionAnalysis.SectionState
 
         DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, Math.PI / 2, True, True, True, 0, True, 2, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
 
@@ -784,7 +784,7 @@ Friend Class ConcreteCirSec
         SectionConcreteSection.ModifyUnits(U, DoRound)
         ParametrizationFromConcreteSection(SectionConcreteSection)
     End Sub
-    Friend Sub WizardInputSteel(ByRef beam As SteelBeam, ByRef internal As Boolean)
+    Friend Sub WizardInputSteel(ByRef beam As SteelBeamXml.SteelBeamSection, ByRef internal As Boolean)
 
         hasSteelBeams = True
         Dim bb As New PositionedSteelBeam
@@ -1204,7 +1204,7 @@ Friend Class ConcreteCirSec
             Dim nosb As Integer = PositionedBeams.Count
 
             For bten As Integer = 1 To nosb
-                Dim beam As SteelBeam = PositionedBeams(bten - 1).BM
+                Dim beam As SteelBeamXml.SteelBeamSection = PositionedBeams(bten - 1).BM
                 'steel 
                 Dim steelMatB As New steel01
                 steelMatB.id = materialId + 2 + bten

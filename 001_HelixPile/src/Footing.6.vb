@@ -13,7 +13,7 @@ Partial Module MOD_Footings
         Public P() As Double
         Public THETA As Double
 
-        Public Function GenerateSlabStripSummaryTable(ByRef MyI As ProjectInformation) As String(,)
+        Public Function GenerateSlabStripSummaryTable(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
             Dim rtn(,) As String
             Dim N2 As Integer
             N2 = SlabStrips.Count - 1
@@ -187,7 +187,7 @@ Partial Module MOD_Footings
         ''' within reach of the footing side nearest the wall line get an increment; farther
         ''' stations return with nothing added.
         ''' </summary>
-        Public Sub CIRIA_METHOD(ByRef MyW As WallResults, ByRef MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef tempUserCode As General_SoilCode, ByRef P3 As Project3D_Deep)
+        Public Sub CIRIA_METHOD(ByRef MyW As WallResults, ByRef MyN1 As Integer, ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of Soil), ByRef LF As Double, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As Project3D_Deep)
             ' Stages past the last entry of P reuse the last load.
             Dim MyN As Integer = Math.Min(MyN1, P.GetUpperBound(0))
             Dim x6 As Integer = -1
@@ -220,7 +220,7 @@ Partial Module MOD_Footings
             Dim PG As DeepExLink.Vertex
             PG = GetTransformedCoordinates(MyW.x, MyW.RES.y, DS.AngleFromY)
             '..................
-            Dim RR As MOD_BoringClass.Boring
+            Dim RR As BoringHelpers.Boring
             RR = DS.BoringAtX(MyW.x, MyN, MySoils)
             Dim sl1 As Soil
             ' The soil is sampled 0.01 below z so the lookup falls inside the layer beneath z
@@ -459,7 +459,7 @@ Partial Module MOD_Footings
         Public MyPile As New Pile
         Public PileIsFixed As Boolean
         Public UserPY As New PYgroupFactors
-        Public DET As New ConcreteDetailedSection
+        Public DET As New SectionAnalysis.SectionState
         Public EmbedmentIntoCap As Double = -1.0
         Public UseHeaderPlate As Boolean = False
         Public PlateB As Double = 0.0
@@ -494,10 +494,10 @@ Partial Module MOD_Footings
             Me.DET.SetFromConcreteSection(Sect1, 0, True, ISCOMPOSITE, False, 0, False, 0, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
         End Sub
 
-        Public Sub Draw(ByRef g As Drawing.Graphics, ByRef MyG As GraphSetting, MyN As Integer, Xo As Double, Yo As Double, ByRef MyI As ProjectInformation, Optional ByVal FootingTHETA As Double = 0.0)
+        Public Sub Draw(ByRef g As Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, MyN As Integer, Xo As Double, Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByVal FootingTHETA As Double = 0.0)
             Draw(g, MyG, MyN, Xo, Yo, MyI, MyPile.MyPile.X, MyPile.MyPile.Y, FootingTHETA)
         End Sub
-        Public Sub Draw(ByRef g As Drawing.Graphics, ByRef MyG As GraphSetting, MyN As Integer, Xo As Double, Yo As Double, ByRef MyI As ProjectInformation, ByRef MyPileX As Double, ByRef MyPileY As Double, Optional ByVal FootingTHETA As Double = 0.0)
+        Public Sub Draw(ByRef g As Drawing.Graphics, ByRef MyG As GraphDrawing2.GraphSettings, MyN As Integer, Xo As Double, Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyPileX As Double, ByRef MyPileY As Double, Optional ByVal FootingTHETA As Double = 0.0)
             'draw at current dir.....can form the basis of the general group drawer
             With MyI
                 .Left = MyG.Xmin
@@ -532,7 +532,7 @@ Partial Module MOD_Footings
             If Me.UseHeaderPlate Then
                 ' The header plate is drawn only when it is enabled and has a positive width.
                 If Me.PlateB > 0.0 Then
-                    Dim NODES As List(Of Node3D) = ReturnHeaderPlateCoordinatePath(MyI, True, FootingTHETA)
+                    Dim NODES As List(Of SlabReinforcement.SlabPoint) = ReturnHeaderPlateCoordinatePath(MyI, True, FootingTHETA)
                     Dim PN As New Pen(Brushes.Black)
                     PN.DashStyle = Drawing2D.DashStyle.Dash
                     Call MOD_Draw2DPlan.DrawClosedNodePathPlan(NODES, g, Xo, Yo, MyG, PN)

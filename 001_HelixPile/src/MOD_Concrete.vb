@@ -98,7 +98,7 @@ Module MOD_Concrete
     'REBAR DATE BASE
     Public Rebars() As Rebar
 
-    Public Sub SetUpAllDefaultRebars(ByRef R() As Rebar, ByRef MyI As ProjectInformation)
+    Public Sub SetUpAllDefaultRebars(ByRef R() As Rebar, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
         SetUpAllDefaultRebars(R, MyI.UnitSystem)
     End Sub
     ''' <summary>
@@ -758,15 +758,15 @@ Module MOD_Concrete
         RebarToString = R.Name & DIVS & R.Standard & DIVS & R.D & DIVS & R.Ast & vbCrLf
     End Function
     Public Sub RebarFromString(ByRef e As String, ByRef R As Rebar, ByRef DIVS As String, ByRef n As Integer)
-        R.Name = ModMain.GetTextToCharNew(e, n, DIVS)
+        R.Name = GetTextToCharNew(e, n, DIVS)
         ' Names starting with D or F map to the phi prefix. Replace acts on every occurrence of
         ' that letter in the name.
         If R.Name.StartsWith("D") Then R.Name = R.Name.Replace("D", GREEK_PHI)
         If R.Name.StartsWith("F") Then R.Name = R.Name.Replace("F", GREEK_PHI)
 
-        R.Standard = ModMain.GetTextToCharNew(e, n, DIVS)
-        R.D = ModMain.GetTextToCharNew(e, n, DIVS)
-        R.Ast = ModMain.GetTextToCharNew(e, n)
+        R.Standard = GetTextToCharNew(e, n, DIVS)
+        R.D = GetTextToCharNew(e, n, DIVS)
+        R.Ast = GetTextToCharNew(e, n)
         R.IsMesh = False
         ' IsMesh is not stored, so it is rebuilt from the W prefix of wire names.
         If R.Name.StartsWith("W") Then R.IsMesh = True
@@ -869,9 +869,9 @@ Module MOD_Concrete
         Dim Rn As Double
         Dim Asp As Double
         Dim Ff As Double
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversion
         Dim SL As New ConcreteSection(0)
-        UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
+        UC = DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
         SL_1.Copy(SL)
 
         ' The conversion is applied to SL only, so SL_1 keeps the caller's units. Unit system 1
@@ -971,7 +971,7 @@ Module MOD_Concrete
     End Function
 
 
-    Public Function W_Slab(ByRef S As ConcreteSection, ByVal MyU As Integer, ByRef MyI As ProjectInformation, ByRef g As Double) As Double
+    Public Function W_Slab(ByRef S As ConcreteSection, ByVal MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef g As Double) As Double
         'This routine will return the slab cross sectional area for the wall and predefined hinged sections
         'Will convert units to be usable and it will return the area. Just treated as a simplified section with the lowest value
         Dim A As Double
@@ -1210,13 +1210,13 @@ Module MOD_Concrete
         Dim PHI_M As Double = 0.9
         Dim SC As New ConcreteSection(0)
         Dim Mt As Double, Mut As Double, Pt As Double
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversion
         S.Copy(SC)
         Mt = M
         Mut = Mu
         Pt = P
         ' UC is only built for other unit systems. In system 1 the values are used as given.
-        If MyU >= 2 Then UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
+        If MyU >= 2 Then UC = DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
         If MyU >= 2 Then
             SC.ModifyUnits(UC, False)
             Mt *= UC.M
@@ -1378,8 +1378,8 @@ Module MOD_Concrete
         Dim PHI_B As Double = 0.9
         Dim Pi1 As Double, ecc As Double, de As Double, et As Double
         Dim SC As New ConcreteSection(0)
-        Dim UC As ModMain.UnitConversion
-        UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
+        Dim UC As UnitConversion
+        UC = DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
         Pa *= UC.F
         S.Copy(SC)
         SC.ModifyUnits(UC, False)
@@ -1483,7 +1483,7 @@ EndOfCalc:
     ''' Minimum flexural steel area for code index nC. Only index 0 has a formula; other indexes
     ''' return 0.
     ''' </summary>
-    Public Function Concrete_Amin(ByVal nC As Integer, ByVal S As MOD_ConcreteSections.ConcreteSection) As Double
+    Public Function Concrete_Amin(ByVal nC As Integer, ByVal S As SectionModule.ConcreteSection) As Double
 
         Select Case nC
             Case 0  'ACI 318-08
@@ -1504,7 +1504,7 @@ EndOfCalc:
     ''' <summary>
     ''' Only nC = 0 returns a value, 6 percent of S.A. Other indexes return 0.
     ''' </summary>
-    Public Function Concrete_Asmax_Comp(ByVal nC As Integer, ByVal S As MOD_ConcreteSections.ConcreteSection) As Double
+    Public Function Concrete_Asmax_Comp(ByVal nC As Integer, ByVal S As SectionModule.ConcreteSection) As Double
 
         Select Case nC
             Case 0 'ACI 318-08, 10.9.12
@@ -1520,18 +1520,18 @@ EndOfCalc:
     ''' </summary>
     Public Function ShrinkageReinforcementRatio(ByRef Icode As Integer, ByRef Fy As Double, ByRef Fc As Double,
                                                 ByRef MyU As Integer, ByRef Smax As Double, ByRef IsGFRP As Boolean,
-                                                ByRef M As MOD_GFRP_Material.GFRP_Material, ByRef Rs As Rebar,
-                                                ByRef MyI As ProjectInformation) As Double
+                                                ByRef M As MaterialLibrary.Laminate, ByRef Rs As Rebar,
+                                                ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim UserFyLimit As Double = Fy
 
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversion
         If IsGFRP Then
             ShrinkageReinforcementRatio = GFRP_DesignCode.MinShringageReinf(M, Rs, True, MyI)
             ' 18 is in unit system 1 lengths and is converted when the project uses another
             ' system.
             Smax = 18 'maximum allowed spacing of Shrinkage reinf in according with code
             If MyU <> 1 Then
-                UC = ModMain.DetermineUnitConvertor(1, MyU)
+                UC = DetermineUnitConvertor(1, MyU)
                 Smax *= UC.Dx
             End If
         Else
@@ -1539,7 +1539,7 @@ EndOfCalc:
                 Case 0  'ACI 318-08,10.9.2 AND 2.8.4
                     If MyU <> 1 Then
                         ' The 60 ksi test is made on a converted copy of Fy.
-                        UserFyLimit *= ModMain.DetermineUnitConvertor(MyU, 1).fc
+                        UserFyLimit *= DetermineUnitConvertor(MyU, 1).fc
                     End If
                     If UserFyLimit < 60 Then
                         ShrinkageReinforcementRatio = 0.002
@@ -1550,7 +1550,7 @@ EndOfCalc:
                         ShrinkageReinforcementRatio = Max(ShrinkageReinforcementRatio, 0.0014)
                         Smax = 18 'maximum allowed spacing of Shrinkage reinf in according with code
                         If MyU <> 1 Then
-                            UC = ModMain.DetermineUnitConvertor(1, MyU)
+                            UC = DetermineUnitConvertor(1, MyU)
                             Smax *= UC.Dx
                         End If
                     End If
@@ -1568,23 +1568,23 @@ EndOfCalc:
     ''' sqrt((P*FS/Pu)^2 + (M*FS/Mu)^2) &lt;= 1. When none passes and IncreaseThickness is set, H
     ''' grows by DSslab while below Dmax. Returns True when a layout was found.
     ''' </summary>
-    Public Function Redesign_WallSlab_Bottom(ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Function Redesign_WallSlab_Bottom(ByRef S As SectionModule.ConcreteSection,
                                              ByVal M As Double, ByVal P As Double,
                                              ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As MOD_Concrete.Rebar, ByVal Smin As Double,
                                              ByVal Smax As Double, ByVal DS As Double, ByVal IncreaseThickness As Boolean,
-                                             ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInformation,
-                                             ByRef MCONC() As MOD_Materials.StructuralMaterial)
+                                             ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInfoHelper.ProjectInfo2,
+                                             ByRef MCONC() As MaterialRoutines.Material)
         Dim i As Integer
         Dim Pu As Double
         Dim Mu As Double
         Dim Ratio As Double
         Dim RatioUC As Double
         Dim DmaxUC As Double
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversion
         Dim AAmp As Double
         Dim Art As Double
         Dim DividedM As Double
-        Dim SL_P As New MOD_ConcreteSections.ConcreteSection(0)
+        Dim SL_P As New SectionModule.ConcreteSection(0)
 
         Dim Smini As Double
         Dim FoundOption As Boolean = False
@@ -1765,7 +1765,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
             If MyI.UnitSystem >= 2 Then
                 ' For other unit systems, SL_P is worked in the base system, with the thickness
                 ' step and limit converted the same way. It is converted back at the end.
-                UC = ModMain.DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
+                UC = DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
 
                 RatioUC = DSslab / UC.Dx
                 DmaxUC = Dmax / UC.Dx
@@ -1863,7 +1863,7 @@ ITERATE2:        'Calc Largest moment, as steel amount is unknown yet
                 End If
 
                 Try
-                    UC = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
+                    UC = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
                     SL_P.ModifyUnits(UC, False)
                 Catch ex As Exception
                     MsgBox(ex.ToString, vbOKOnly, MyProgName & ": ERROR CONVERTING UNITS TEMP SLABS")
@@ -1889,12 +1889,12 @@ EndOfFunction:
     ''' The same search as Redesign_WallSlab_Bottom, applied to the top layer RStop, with top-side
     ''' bending in the flexural call.
     ''' </summary>
-    Public Function Redesign_WallSlab_Top(ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Function Redesign_WallSlab_Top(ByRef S As SectionModule.ConcreteSection,
                                           ByVal M As Double, ByVal P As Double,
                                           ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As MOD_Concrete.Rebar, ByVal Smin As Double,
                                           ByVal Smax As Double, ByVal DS As Double, ByVal IncreaseThickness As Boolean,
-                                          ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInformation,
-                                          ByRef MCONC() As MOD_Materials.StructuralMaterial)
+                                          ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInfoHelper.ProjectInfo2,
+                                          ByRef MCONC() As MaterialRoutines.Material)
         'This routine will make sure the section is capable of doing its job while subjected to moment. If not
         'it will increase reinforcement whenever possible. If it is not possible to increase
         'reinnforcement then minimum spacing is increased if it is increased section hight will be increased if not
@@ -1904,11 +1904,11 @@ EndOfFunction:
         Dim Ratio As Double
         Dim RatioUC As Double
         Dim DmaxUC As Double
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversion
         Dim AAmp As Double
         Dim Art As Double
         Dim DividedM As Double
-        Dim SL_P As New MOD_ConcreteSections.ConcreteSection(0)
+        Dim SL_P As New SectionModule.ConcreteSection(0)
 
         Dim Smini As Double
         Dim FoundOption As Boolean = False
@@ -2061,8 +2061,8 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
             ElseIf MyI.UnitSystem >= 2 Then
 
                 'STEP 1: Calc C  unit conversions
-                UC = ModMain.DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
-                Dim TMyI As ProjectInformation
+                UC = DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
+                Dim TMyI As ProjectInfoHelper.ProjectInfo2
                 ResetProjectInfo(TMyI, 1)
                 RatioUC = DSslab / UC.Dx
                 DmaxUC = Dmax / UC.Dx
@@ -2149,7 +2149,7 @@ ITERATE2:       W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                 End If
 
                 Try
-                    UC = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
+                    UC = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
                     SL_P.ModifyUnits(UC, False)
                 Catch EX As Exception
                     MsgBox(EX.ToString, vbOKOnly, MyProgName & ": ERROR CONVERTING UNITS TEMP SLABS")
@@ -2172,13 +2172,13 @@ EndOfFunction:
     ''' The same search for a circular column. Bars are spread around the circle of diameter H -
     ''' 2*C, Smini is their arc spacing, and CIRCOL_Mult gives the moment capacity.
     ''' </summary>
-    Public Function Redesign_WallSlab_CIRcolTop(ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Function Redesign_WallSlab_CIRcolTop(ByRef S As SectionModule.ConcreteSection,
                                           ByVal M As Double, ByVal P As Double,
                                           ByRef MyFS As Double, ByRef Lu As Double, ByRef R() As MOD_Concrete.Rebar, ByVal Smin As Double,
                                           ByVal Smax As Double, ByVal DS As Double, ByVal IncreaseThickness As Boolean,
-                                          ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInformation,
-                                          ByRef MCONC() As MOD_Materials.StructuralMaterial,
-                                          ByRef MREB() As MOD_Materials.StructuralMaterial)
+                                          ByVal Dmax As Double, ByVal DSslab As Double, MyI As ProjectInfoHelper.ProjectInfo2,
+                                          ByRef MCONC() As MaterialRoutines.Material,
+                                          ByRef MREB() As MaterialRoutines.Material)
         'This routine will make sure the section is capable of doing its job while subjected to moment. If not
         'it will increase reinforcement whenever possible. If it is not possible to increase
         'reinnforcement then minimum spacing is increased if it is increased section hight will be increased if not
@@ -2188,11 +2188,11 @@ EndOfFunction:
         Dim Ratio As Double
         Dim RatioUC As Double
         Dim DmaxUC As Double
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversion
         Dim AAmp As Double
         Dim Art As Double
         Dim DividedM As Double
-        Dim SL_P As New MOD_ConcreteSections.ConcreteSection(0)
+        Dim SL_P As New SectionModule.ConcreteSection(0)
         Dim Smini As Double
         Dim FoundOption As Boolean = False
         Dim isOK() As Boolean
@@ -2353,10 +2353,10 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
             ElseIf MyI.UnitSystem >= 2 Then
 
                 'STEP 1: Calc C  unit conversions
-                UC = ModMain.DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
+                UC = DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
                 ' TMyI is reset with unit system 1 and passed to CIRCOL_Mult, since SL_P is now in
                 ' the base system.
-                Dim TMyI As ProjectInformation
+                Dim TMyI As ProjectInfoHelper.ProjectInfo2
                 ResetProjectInfo(TMyI, 1)
                 RatioUC = DSslab / UC.D
                 DmaxUC = Dmax / UC.D
@@ -2446,7 +2446,7 @@ ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                 End If
 
                 Try
-                    UC = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
+                    UC = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
                     SL_P.ModifyUnits(UC, False)
                 Catch EX As Exception
                     MsgBox(EX.ToString, vbOKOnly, MyProgName & ": ERROR CONVERTING UNITS TEMP SLABS")
@@ -2470,7 +2470,7 @@ EndOfFunction:
     ''' per length unit and rotated THETA degrees. Shear legs are drawn first as lines, then the top
     ''' and bottom bars.
     ''' </summary>
-    Public Sub Draw_SlabSection(ByRef g As Drawing.Graphics, ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Sub Draw_SlabSection(ByRef g As Drawing.Graphics, ByRef S As SectionModule.ConcreteSection,
                                 ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCL As Double,
                                 ByRef Fcolor As Drawing.Color)
         Dim x2 As Integer, y2 As Integer
@@ -2620,7 +2620,7 @@ EndOfFunction:
     ''' Same outline and bars, with a chosen line colour and an optional dash. There are no shear
     ''' legs and no 200-bar limit.
     ''' </summary>
-    Public Sub Draw_SlabSection(ByRef g As Drawing.Graphics, ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Sub Draw_SlabSection(ByRef g As Drawing.Graphics, ByRef S As SectionModule.ConcreteSection,
                                 ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCL As Double,
                                 ByRef Fcolor As Drawing.Color, ByRef Lcolor As Drawing.Color, ByRef UseDashB As Boolean)
         Dim x2 As Integer, y2 As Integer
@@ -2731,7 +2731,7 @@ EndOfFunction:
     ''' <summary>
     ''' Separate X and Y scales; bar circles use SCLX for their size.
     ''' </summary>
-    Public Sub Draw_SlabSectionDistortedScale(ByRef g As Drawing.Graphics, ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Sub Draw_SlabSectionDistortedScale(ByRef g As Drawing.Graphics, ByRef S As SectionModule.ConcreteSection,
                                 ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLX As Double, ByRef SCLY As Double,
                                 ByRef Fcolor As Drawing.Color, ByRef Lcolor As Drawing.Color, ByRef UseDashB As Boolean)
         Dim x2 As Integer, y2 As Integer
@@ -2844,7 +2844,7 @@ EndOfFunction:
     ''' Top bars span Bf and bottom bars span Tw. Inner flange bars, a second web layer and side
     ''' bars are drawn when defined.
     ''' </summary>
-    Public Sub Draw_TSlabSection(ByRef g As Drawing.Graphics, ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Sub Draw_TSlabSection(ByRef g As Drawing.Graphics, ByRef S As SectionModule.ConcreteSection,
                                 ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCL As Double,
                                 ByRef Fcolor As Drawing.Color)
         Dim X1 As Integer
@@ -2980,7 +2980,7 @@ EndOfFunction:
     ''' Spreads nBar bars evenly between the cover lines across Twidth, shifted by Yinit. Twidth =
     ''' 12, C = 2 and nBar = 5 give -4, -2, 0, 2 and 4.
     ''' </summary>
-    Sub DrawHorizontalReinforcementSet(ByRef g As Drawing.Graphics, ByRef RS As MOD_ConcreteSections.ReinforcementSet,
+    Sub DrawHorizontalReinforcementSet(ByRef g As Drawing.Graphics, ByRef RS As SectionModule.RebarGroup,
                                        ByRef xDraw As Double, ByRef Twidth As Double, ByRef Xo As Integer, ByRef Yo As Integer,
                            ByRef THETA As Double, ByRef THETArad As Double, ByRef SCL As Double,
                            ByRef Yinit As Double, ByRef nBar As Integer)
@@ -3006,7 +3006,7 @@ EndOfFunction:
             Next
         End If
     End Sub
-    Sub DrawHorizontalReinforcementLayer(ByRef g As Drawing.Graphics, ByRef RS As MOD_ConcreteSections.ReinforcementLayer,
+    Sub DrawHorizontalReinforcementLayer(ByRef g As Drawing.Graphics, ByRef RS As SectionModule.ReinforcementLayer,
                                    ByRef xDraw As Double, ByRef Twidth As Double, ByRef Xo As Integer, ByRef Yo As Integer,
                        ByRef THETA As Double, ByRef THETArad As Double, ByRef SCL As Double,
                        ByRef Yinit As Double, ByRef nBar As Integer)
@@ -3068,7 +3068,7 @@ EndOfFunction:
     ''' Reversed T, with the web at the -X end and the flange toward +X. Top bars span Tw and bottom
     ''' bars span Bf.
     ''' </summary>
-    Public Sub Draw_TSlabSectionReversed(ByRef g As Drawing.Graphics, ByRef S As MOD_ConcreteSections.ConcreteSection,
+    Public Sub Draw_TSlabSectionReversed(ByRef g As Drawing.Graphics, ByRef S As SectionModule.ConcreteSection,
                                 ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCL As Double,
                                 ByRef Fcolor As Drawing.Color)
         Dim X1 As Integer
@@ -3200,7 +3200,7 @@ EndOfFunction:
     ''' first.
     ''' </summary>
     Public Sub GeneratePath_SlabSection(ByRef grp As Drawing.Drawing2D.GraphicsPath,
-                                 ByRef S As MOD_ConcreteSections.ConcreteSection,
+                                 ByRef S As SectionModule.ConcreteSection,
                                  ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCL As Double)
         Dim X1 As Integer
         Dim Y1 As Integer
@@ -3255,7 +3255,7 @@ EndOfFunction:
     ''' Same path with separate X and Y scales.
     ''' </summary>
     Public Sub GeneratePath_SlabSectionDistortedSlace(ByRef grp As Drawing.Drawing2D.GraphicsPath,
-                                 ByRef S As MOD_ConcreteSections.ConcreteSection,
+                                 ByRef S As SectionModule.ConcreteSection,
                                  ByRef THETA As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef SCLX As Double, ByRef SCLY As Double)
         Dim X1 As Integer
         Dim Y1 As Integer
@@ -3445,7 +3445,7 @@ EndOfFunction:
                                 ByVal P As Double, ByVal R_Spiral As Boolean,
                           ByVal Fspy As Double, ByVal Asp As Double,
                           ByRef EyREB As Double,
-                          ByRef MyI As ProjectInformation) As Double
+                          ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim Nreb As Integer = S.RStop(0).N
         Dim i As Integer
         Dim Dc As Double
@@ -3500,7 +3500,7 @@ EndOfFunction:
                               ByVal Ks As Double, ByVal IsSpiral As Boolean,
                               ByVal Fy As Double, ByVal Fc As Double,
                               ByVal Fspy As Double, ByVal Asp As Double,
-                              ByRef MyI As ProjectInformation) As Double
+                              ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim A As Double
         Dim alpha As Double = 0.8
         Dim i As Integer
@@ -3532,7 +3532,7 @@ EndOfFunction:
     Public Function CIRCOL_Mo(ByRef XR() As Double, ByRef YR() As Double, ByRef AR() As Double,
                             ByRef Dc As Double, ByRef Fy As Double, ByRef Fc As Double,
                             ByVal Es As Double, ByRef Econc As Double, ByVal MyU As Integer,
-                            ByRef MyI As ProjectInformation)
+                            ByRef MyI As ProjectInfoHelper.ProjectInfo2)
         Dim ecu As Double
         Dim FIRST_XR As Double = XR(0)
         Dim LAST_XR As Double = XR(0)
@@ -3623,14 +3623,14 @@ EndOfFunction:
     ''' </summary>
     Public Function CIRCOL_MultCONV(ByRef S As ConcreteSection, ByVal Paxial As Double, ByVal MyU As Integer, _
                                     ByVal IsSpiral As Boolean, ByVal Fspy As Double, ByVal Asp As Double,
-                                    ByRef MCONC() As MOD_Materials.StructuralMaterial,
-                                    ByRef MREB() As MOD_Materials.StructuralMaterial,
-                                    ByRef MyI As ProjectInformation) As Double
-        Dim ST As New MOD_ConcreteSections.ConcreteSection(0)
+                                    ByRef MCONC() As MaterialRoutines.Material,
+                                    ByRef MREB() As MaterialRoutines.Material,
+                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
+        Dim ST As New SectionModule.ConcreteSection(0)
         Dim P1 As Double
         Dim PMAX As Double
-        Dim UC As ModMain.UnitConversion
-        Dim MM As MODprojectInfo.ProjectInformation
+        Dim UC As UnitConversion
+        Dim MM As ProjectInfoHelper.ProjectInfo2
         Dim EyREB As Double
         Dim FspyConv As Double
         'UnitConvert(0)= US kip ,ksi, etc
@@ -3642,7 +3642,7 @@ EndOfFunction:
         P1 = Paxial
         If MyU >= 2 Then
             'Converts X to ft
-            UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
+            UC = DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
             ST.ModifyUnits(UC, False)
             EyREB *= UC.E
             Paxial *= UC.F
@@ -3664,7 +3664,7 @@ EndOfFunction:
     ''' compression fibre to Fc, neither below 0. A &lt;= 0 gives 0.
     ''' </summary>
     Public Function PlainConcrete_Mcap(ByRef Sxx As Double, ByRef A As Double, ByRef P As Double, ByRef Ft As Double,
-                                       ByRef Fc As Double, ByRef MyU As Integer, ByRef MyI As ProjectInformation) As Double
+                                       ByRef Fc As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim Mt As Double, Mc As Double
         Dim CF As Double = 1
         Dim CL As Double = 1
@@ -3689,7 +3689,7 @@ EndOfFunction:
     ''' </summary>
     Public Function PlainConcrete_McapMinFc(ByRef Sxx As Double, ByRef A As Double, ByRef P As Double, ByRef M As Double,
                                             ByRef FcTP As Double, ByRef MyU As Integer, ByRef FS As Double,
-                                            ByRef MyI As ProjectInformation) As Double
+                                            ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim Fmax As Double
         Dim CS As Double = 1
         Dim CL As Double = 1
@@ -3864,7 +3864,7 @@ firstExit:
         Dim Smax As Double
         Dim VsMax As Double
         Dim Ag As Double
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversion
         Dim FY_1 As Double
         Dim VuTOT As Double
 
@@ -3876,7 +3876,7 @@ firstExit:
         ' Two legs of the transverse bar count toward Av.
         Av = SL.Rv.Ast * 2 '9Jul14 Av for shear. RT is used for torsion.
         If MyU >= 2 Then
-            UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))  ' Will convert to L1 units
+            UC = DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))  ' Will convert to L1 units
             SL1.ModifyUnits(UC, False)
             Vu *= UC.F
             Nu *= UC.F
@@ -4063,7 +4063,7 @@ exhand:
     ''' converted to the base system, and the result is converted back.
     ''' </summary>
     Public Function Vconc_Cap_Slab(ByRef SL As ConcreteSection, ByRef Av1 As Double, ByRef Sv1 As Double,
-                                   ByRef Vu As Double, ByRef MyI As ProjectInformation) As Double
+                                   ByRef Vu As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim UN As Integer
         Dim Fcp As Double
         Dim Fyp As Double
@@ -4074,12 +4074,12 @@ exhand:
         Dim S As ConcreteSection = New ConcreteSection(0)
         Dim Av As Double = Av1
         Dim Sv As Double = Sv1
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversion
         SL.Copy(S)
         Try
             If MyI.UnitSystem >= 2 Then 'make an L1 replica
                 UN = MyI.UnitSystem
-                UC = ModMain.DetermineUnitConvertor(UnitConvert(UN - 1), UnitConvert(0)) ' converts to L1
+                UC = DetermineUnitConvertor(UnitConvert(UN - 1), UnitConvert(0)) ' converts to L1
                 S.ModifyUnits(UC, False)
                 Sv *= UnitConvert(UN - 1).Dx / UnitConvert(0).Dx
                 Av *= UnitConvert(UN - 1).A / UnitConvert(0).A
@@ -4112,7 +4112,7 @@ exhand:
     ''' <summary>
     ''' Av is taken from the Rv bar over width Bf at spacing Sh, and Sv from the section.
     ''' </summary>
-    Public Function Vconc_Cap_Slab(ByRef SL As ConcreteSection, ByRef Vu As Double, ByRef MyI As ProjectInformation) As Double
+    Public Function Vconc_Cap_Slab(ByRef SL As ConcreteSection, ByRef Vu As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim UN As Integer
         Dim Fcp As Double
         Dim Fyp As Double
@@ -4123,7 +4123,7 @@ exhand:
         Dim S As ConcreteSection = New ConcreteSection(0)
         Dim Av As Double = 0.0#
         Dim Sv As Double = SL.Sv
-        Dim UC As ModMain.UnitConversion
+        Dim UC As UnitConversion
         'Sometimes selected rebars have 0 capacity
         Try
             ' Rv.Ast = 0.2 with Bf = 12 and Sh = 6 gives Av = 0.4.
@@ -4136,7 +4136,7 @@ exhand:
         Try
             If MyI.UnitSystem >= 2 Then 'make an L1 replica
                 UN = MyI.UnitSystem
-                UC = ModMain.DetermineUnitConvertor(UnitConvert(UN - 1), UnitConvert(0)) '0=L1 converts to L1
+                UC = DetermineUnitConvertor(UnitConvert(UN - 1), UnitConvert(0)) '0=L1 converts to L1
                 S.ModifyUnits(UC, False)
                 Sv *= UnitConvert(UN - 1).Dx / UnitConvert(0).Dx
                 Av *= UnitConvert(UN - 1).A / UnitConvert(0).A
@@ -4176,7 +4176,7 @@ exhand:
     ''' Returns FR*2*sqrt(f'c) as a stress in the caller's units for Icode 0; other codes return 0.
     ''' Fc1 = 4 ksi and FR = 0.75 give about 94.9 psi, which is 0.0949 in ksi.
     ''' </summary>
-    Public Function VFrFvc_ACI318(ByRef Icode As Integer, ByRef Fc1 As Double, ByRef FR As Double, ByRef MyU As Integer, ByRef MyI As ProjectInformation) As Double
+    Public Function VFrFvc_ACI318(ByRef Icode As Integer, ByRef Fc1 As Double, ByRef FR As Double, ByRef MyU As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim L As Double = Fc1
         Dim T As Double
         Dim EL As Double = 1000

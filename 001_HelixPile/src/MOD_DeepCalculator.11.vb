@@ -244,12 +244,12 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
         Public Shared Function GetTotalSideWallLoad(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer) As NodeTools.NODE
-            Dim tot As New NodeTools.NODE()
+            Dim tot As New NODE()
             If F.IsActive(MyN) = False Then Return tot
             If F.UseSideWalls = False Then Return tot
             For Each w As PerimeterWall In F.SideWalls
                 For Each ww In w.RES
-                    Dim t1 As New NodeTools.NODE
+                    Dim t1 As New NODE
                     t1 = ww.CalculateTotalForceXY(MyN, 0)
                     tot.X += t1.X
                     tot.Y += t1.Y
@@ -262,7 +262,7 @@ Partial Module MOD_DeepCalculator
         ''' -1. A load along +X gives X = -1, Y = -1.
         ''' </summary>
         Public Shared Function GetFootingDrivingDirectionsXY(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer) As NodeTools.NODE
-            Dim DirXY As New NodeTools.NODE
+            Dim DirXY As New NODE
             Dim RotXY As Double = GetFootingLoadingDirection(F, MyN)
             DirXY.X = Math.Cos(RotXY)
             DirXY.Y = Math.Sin(RotXY)
@@ -284,12 +284,12 @@ Partial Module MOD_DeepCalculator
                                          ByRef F As MOD_Footings.Footing,
                                          ByRef P3 As Project3D_Deep,
                                          ByRef MySL As List(Of Soil),
-                                         ByRef UserSoilCodeIndex1 As General_SoilCode)
+                                         ByRef UserSoilCodeIndex1 As SoilCodeDefaults.SoilCodeSet)
 
-            Dim LcBoring As New BoringHelpers.Boring(False)
+            Dim LcBoring As New Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(LcBoring, False, False)
-            Dim ScratchWriter As New ScratchWriter()
-            Dim myList As New List(Of MOD_StageClass.Stage)
+            Dim ScratchWriter As New FileUtilities.LogFile()
+            Dim myList As New List(Of Stage)
             'temporary soil parameters and propertied used for spring calculations
             For i As Integer = 0 To DS.GetNumberOfStages()
                 myList.Add(DS.Stages(i))
@@ -308,7 +308,7 @@ Partial Module MOD_DeepCalculator
             Dim xx As Boolean = True
 
             If Math.Cos(w.RES.xAxisRAD) < 0.0 Then xx = False
-            Dim SurfaceAngle As Double = ModMain.SurfaceAngle_AtX(MyN, DS.Stages(MyN), xx, w.RES.x)
+            Dim SurfaceAngle As Double = SurfaceAngle_AtX(MyN, DS.Stages(MyN), xx, w.RES.x)
             ' Slope counts in proportion to the axis x component: 0.2 rad on an axis at 60 degrees
             ' becomes 0.1, and an axis along y sees none.
             SurfaceAngle *= Math.Abs(Math.Cos(w.RES.xAxisRAD))
@@ -320,13 +320,13 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Shared Sub SetSoilSpringActiveAtRestPassive(ByRef MyN As Integer, ByRef aSUR As Double, ByRef ST As MOD_StageClass.Stage, ByRef s As SoilSpring)
+        Public Shared Sub SetSoilSpringActiveAtRestPassive(ByRef MyN As Integer, ByRef aSUR As Double, ByRef ST As MOD_StageClass.Stage, ByRef s As SoilMath.SoilData2)
             Dim KangleA As Double = Math.PI / 2
             Dim Beta As Double = 0
 
-            Dim Ka As Double = MODsoils.Coulomb_Ka(s.Fr(MyN), KangleA, aSUR, Beta, True, True)
+            Dim Ka As Double = Coulomb_Ka(s.Fr(MyN), KangleA, aSUR, Beta, True, True)
             ' Kp uses the stage's seismic accelerations; Ka does not.
-            Dim Kp As Double = MODsoils.Lancellota_Kp(s.Fr(MyN), aSUR, Beta, True, True, ST.EQ_ax, ST.EQ_az)
+            Dim Kp As Double = Lancellota_Kp(s.Fr(MyN), aSUR, Beta, True, True, ST.EQ_ax, ST.EQ_az)
 
             ' Cohesion lowers active stress but not below zero: Ka = 0.33, Sv = 100 and c = 10
             ' give 33 - 11.5 = 21.5.
@@ -336,7 +336,7 @@ Partial Module MOD_DeepCalculator
             s.So(MyN) = (1 - Math.Sin(s.Fr(MyN))) * s.Sv(MyN)
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As General_SoilCode)
+        Public Shared Sub GenerateSeismicPressuresForSideWalls(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             If DS.Stages(MyN).EQ_Use = False Then Exit Sub
             ' Soils are cloned once and the same list is passed for every wall result.
             Dim MyTempSoils As New List(Of Soil)
@@ -353,7 +353,7 @@ Partial Module MOD_DeepCalculator
 
 
         End Sub
-        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As General_SoilCode, ByRef MySoils As List(Of Soil))
+        Public Shared Sub GenerateSeismicPressuresForWallResults(ByRef w As WallResults, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MySoils As List(Of Soil))
 
             Dim MyBoring = DS.BoringAtX(w.RES.x, MyN, P3.Soils)
             MOD_Seismic.SeismicWallResultCalculator.Calculate_Seismic_Pres(MyN, w, DS.Stages(MyN), MyBoring, tempUserCode, False, Nothing, DS, MySoils, False, Nothing, Nothing, P3)
@@ -366,11 +366,11 @@ Partial Module MOD_DeepCalculator
         ''' </summary>
         Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
             If F.UseSideWalls = False Then Exit Sub 'no side walls
-            Dim tempStages As New List(Of MOD_StageClass.Stage)
+            Dim tempStages As New List(Of Stage)
             For i As Integer = 0 To DS.GetNumberOfStages()
                 tempStages.Add(DS.Stages(i))
             Next
-            Dim tempBoring As New BoringHelpers.Boring(False)
+            Dim tempBoring As New Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(tempBoring, False, False)
             Dim tempSoils As New List(Of Soil)
             For Each s As Soil In P3.Soils
@@ -378,7 +378,7 @@ Partial Module MOD_DeepCalculator
             Next
 
 
-            Dim tempUserCode As New General_SoilCode 'setup default temp code
+            Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet 'setup default temp code
             DS.Return_TempUserCode(0, tempUserCode)
             For Each w In F.SideWalls
                 For Each u In w.RES
@@ -396,13 +396,13 @@ Partial Module MOD_DeepCalculator
         ''' factors come last so they scale the stresses just computed.
         ''' </summary>
         Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep, ByRef MyN As Integer)
-            Dim tempUserCode As New General_SoilCode 'setup default temp code
+            Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet 'setup default temp code
             DS.Return_TempUserCode(MyN, tempUserCode)
             ' Surcharges here use no strength factor and no earthquake; seismic pressures are
             ' added afterwards.
             Dim SoilCodeStrengthF As Double = 1.0 'all strengths are calculated using default strengthening factors
             Dim EarthQuakeActive As Boolean = False
-            Dim tempBoring As New BoringHelpers.Boring(False)
+            Dim tempBoring As New Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(tempBoring, False, False)
             Dim tempSoils As New List(Of Soil)
             For Each s As Soil In P3.Soils
@@ -427,7 +427,7 @@ Partial Module MOD_DeepCalculator
         ''' Only the first soil-code entry is used. Passive stresses are divided by F_RES, so F_RES
         ''' = 1.5 turns Sp = 30 into 20. Active and at-rest stresses are multiplied by F_DriveEarth.
         ''' </summary>
-        Public Shared Sub AdjustSideWallPressuresForSoilCode(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef tempUserCode As General_SoilCode)
+        Public Shared Sub AdjustSideWallPressuresForSoilCode(ByRef MyN As Integer, ByRef F As MOD_Footings.Footing, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             Dim LF_Kp As Double = tempUserCode.S(0).F_RES
             If LF_Kp <> 1.0 Then AdjustPassiveSoilPressuresDueToSoilCodeFooting(MyN, F, LF_Kp)
             Dim LF_Ka As Double = tempUserCode.S(0).F_DriveEarth

@@ -36,7 +36,7 @@ Partial Module MOD_DeepCalculator
                                                    ByRef MyW As WallResults,
                                                    ByRef MyST As MOD_StageClass.Stage,
                                                    ByRef DS As MOD_DesignSection.DesignSection,
-                                                   ByRef TempUserCode As General_SoilCode,
+                                                   ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet,
                                                    ByRef SoilCase1 As Integer,
                                                    ByRef EchoString As String,
                                                    ByRef DR_Side As Integer,
@@ -46,14 +46,14 @@ Partial Module MOD_DeepCalculator
                                                    IgnoreFieldSurcargesB As Boolean,
                                                    ByRef UseRigidityEquationsB As Boolean,
                                                    ByRef OptRecordXML As Boolean,
-                                                   ByRef MyXML As MyXML_Result,
+                                                   ByRef MyXML As FormulaFormatting.FractionBuilder,
                                                    ByRef OptUseDistributionApproach As Integer,
                                                    ByRef MyB As BoringHelpers.Boring,
                                                    ByRef MySoils As List(Of Soil),
                                                    ByRef MyS As MOD_Surcharges.Surcharge,
                                                    ByRef iSur As Integer,
                                                    ByRef mElasticLoads As Double,
-                                                   ByRef MyScratch As ScratchWriter,
+                                                   ByRef MyScratch As FileUtilities.LogFile,
                                                    ByRef P3 As Project3D_Deep)
 
 
@@ -98,7 +98,7 @@ Partial Module MOD_DeepCalculator
             mElasticFactor = Max(mElasticLoads, 0)
 
 
-            Dim DesignPoint As New Dpoint
+            Dim DesignPoint As New GraphDrawing2.DataPoint
 
             mElasticLoads_Line = 0
             UseRigidity = UseRigidityEquationsB

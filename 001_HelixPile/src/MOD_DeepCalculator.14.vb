@@ -11,7 +11,7 @@ Partial Module MOD_DeepCalculator
         ''' 0 for point loads, for loads on the wall, for sides skipped by IgnoreSide, and on any
         ''' exception.
         ''' </summary>
-        Public Shared Function SH_StripLoad(ByVal MyS As MOD_Surcharges.Surcharge, ByVal MyN As Integer, ByVal P As Dpoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef MyST As MOD_StageClass.Stage, ByRef MyWinst As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef CutOffAboveLoad As Double, ByRef P3 As Project3D_Deep, Optional ByVal IgnoreSide As Integer = 0) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
+        Public Shared Function SH_StripLoad(ByVal MyS As MOD_Surcharges.Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef MyST As MOD_StageClass.Stage, ByRef MyWinst As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef CutOffAboveLoad As Double, ByRef P3 As Project3D_Deep, Optional ByVal IgnoreSide As Integer = 0) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
             'Extended for multi-points load
             'MyWinst contains the wall in question (already copied from DS.WallResults(Winst))
             Dim IsSurfaceNew As Boolean
@@ -19,7 +19,7 @@ Partial Module MOD_DeepCalculator
             Dim dH As Double
             Dim dB As Double, dQ As Double
             Dim x1 As Double, x2 As Double, y1 As Double, y2 As Double, dQx As Double, dQy As Double, dQz As Double
-            Dim q1 As New Dpoint, q2 As New Dpoint, p1 As New Dpoint, p2 As New Dpoint
+            Dim q1 As New GraphDrawing2.DataPoint, q2 As New GraphDrawing2.DataPoint, p1 As New GraphDrawing2.DataPoint, p2 As New GraphDrawing2.DataPoint
             Dim HWall As Double, HWallR As Double, HWallSide As Double
             Dim ySUR As Double, ySurfaceAtX As Double
             SH_StripLoad = 0
@@ -211,14 +211,14 @@ Partial Module MOD_DeepCalculator
         ''' Same slicing as the surface branch of SH_StripLoad, but every slice sits at elevation
         ''' ELsurface and is always treated as a surface load with the given Hwall.
         ''' </summary>
-        Public Function SH_StripLoad_ForceTreatAsSurfaceLoad(ByVal MyS As MOD_Surcharges.Surcharge, ByVal MyN As Integer, ByVal P As Dpoint, ByVal v As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef Hwall As Double, ByRef ELsurface As Double) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
+        Public Function SH_StripLoad_ForceTreatAsSurfaceLoad(ByVal MyS As MOD_Surcharges.Surcharge, ByVal MyN As Integer, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef Hwall As Double, ByRef ELsurface As Double) As Double ' Lateral Load due to Rectangular Surcharge Load or Fill
             'Extended for multi-points load
             'Copied from SH_StripLoad to treat the loads as cut
             Dim i As Integer, n As Integer = 50
             Dim dH As Double
             Dim dB As Double, dQ As Double
             Dim x1 As Double, x2 As Double, y1 As Double, y2 As Double, dQx As Double, dQy As Double
-            Dim q1 As New Dpoint, q2 As New Dpoint, p1 As New Dpoint, p2 As New Dpoint
+            Dim q1 As New GraphDrawing2.DataPoint, q2 As New GraphDrawing2.DataPoint, p1 As New GraphDrawing2.DataPoint, p2 As New GraphDrawing2.DataPoint
             Dim ySUR As Double
             SH_StripLoad_ForceTreatAsSurfaceLoad = 0
             dB = MyS.x(1) - MyS.x(0)
@@ -274,7 +274,7 @@ Partial Module MOD_DeepCalculator
         ''' passes it to SH_LineLoad. The result is signed by which side of the centroid the point
         ''' lies on.
         ''' </summary>
-        Public Shared Function DH_StripLoad(ByVal q1 As Dpoint, ByVal q2 As Dpoint, ByVal P1 As Dpoint, ByVal P2 As Dpoint, ByVal P As Dpoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef ySUR As Double, ByRef UseRigidityEquations As Boolean, ByRef Hwall As Double, ByRef OptEquationMethod As Integer, ByRef MyI As ProjectInformation) As Double ' Lateral Load due to Rectangular Surcharge Load
+        Public Shared Function DH_StripLoad(ByVal q1 As GraphDrawing2.DataPoint, ByVal q2 As GraphDrawing2.DataPoint, ByVal P1 As GraphDrawing2.DataPoint, ByVal P2 As GraphDrawing2.DataPoint, ByVal P As GraphDrawing2.DataPoint, ByVal v As Double, ByVal IsSurface As Boolean, ByRef ySUR As Double, ByRef UseRigidityEquations As Boolean, ByRef Hwall As Double, ByRef OptEquationMethod As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double ' Lateral Load due to Rectangular Surcharge Load
             Dim SH As Double
             Dim DZ As Double, DX As Double, xC As Double, yC As Double, Bload As Double, Wload As Double
             Dim i1 As Double, i2 As Double, j1 As Double, j2 As Double
@@ -339,7 +339,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Function Calculate_SH_StripLoads_AtPoint(ByRef MyN As Integer, ByRef S As List(Of MOD_Surcharges.Surcharge), ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef v As Double, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef UseRigidityEquations As Boolean, ByRef SC As SoilCodeCase, ByRef P3 As Project3D_Deep, Optional IgnoreSide As Integer = 0) As Double
             Dim i As Integer
             Dim SH As Double, SH_Sum As Double, SH_Piece As Double
-            Dim Ptmp As Dpoint
+            Dim Ptmp As GraphDrawing2.DataPoint
             Dim LF As Double, LL As Double
             If S.Count = 0 Then Exit Function
             Ptmp.X = x

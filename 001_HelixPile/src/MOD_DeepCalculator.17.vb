@@ -25,7 +25,7 @@ Partial Module MOD_DeepCalculator
         Public Shared Sub StripSurcharge_ApplyFromVerticalStressAndKaOneDirection(ByRef S1 As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
                                     ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer, ByVal THETAdegV As Double,
                                     ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
-                                    ByRef tempUserCode As General_SoilCode, ByVal OptIgnoreBelowExc As Boolean, ByRef P3 As Project3D_Deep)
+                                    ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal OptIgnoreBelowExc As Boolean, ByRef P3 As Project3D_Deep)
 
             Dim nelmX As Integer = MyW.RES.EL.GetUpperBound(0)
             Dim NoSp As Integer = nelmX
@@ -65,7 +65,7 @@ Partial Module MOD_DeepCalculator
 
         End Sub
 
-        Public Overloads Shared Function SurchargeOnSpringFromKaSV(ByRef S As SoilSpring,
+        Public Overloads Shared Function SurchargeOnSpringFromKaSV(ByRef S As SoilMath.SoilData2,
                                     ByRef MyN As Integer, ByRef SV1 As Double, ByRef ST As MOD_StageClass.Stage) As Double
 
             Dim OutSv As Double = 0
@@ -83,7 +83,7 @@ Partial Module MOD_DeepCalculator
             End If
             Return OutSv
         End Function
-        Public Overloads Shared Function SurchargeOnSpringFromKoSV(ByRef S As SoilSpring, ByRef MyN As Integer,
+        Public Overloads Shared Function SurchargeOnSpringFromKoSV(ByRef S As SoilMath.SoilData2, ByRef MyN As Integer,
                                     ByRef SV1 As Double, ByRef MyW As WallResults) As Double
             Dim OutSv As Double = 0
             If (S.IsActive(MyN)) And (SV1 <> 0) Then
@@ -92,7 +92,7 @@ Partial Module MOD_DeepCalculator
             Return OutSv
         End Function
 
-        Public Overloads Shared Function SurchargeOnSpringFromKaKoSV(ByRef S As SoilSpring,
+        Public Overloads Shared Function SurchargeOnSpringFromKaKoSV(ByRef S As SoilMath.SoilData2,
                                                                     ByRef MyN As Integer, ByRef SV1 As Double, ByRef MyW As WallResults,
                                                                     ByRef ST As MOD_StageClass.Stage) As Double
 
@@ -110,7 +110,7 @@ Partial Module MOD_DeepCalculator
         Public Overloads Shared Sub StripSurcharges_ApplyToVerticalStress(ByRef S1() As MOD_Surcharges.SurCharge, ByRef MyW As WallResults,
                                                     ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
-                                                    ByRef TempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
+                                                    ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
                                                     ByRef DR_Side As Integer, ByRef UseStandardFactorB As Boolean,
                                                     ByRef StandardFactor As Double, ByRef MySpaceS As String)
 
@@ -125,7 +125,7 @@ Partial Module MOD_DeepCalculator
                                                     ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
                                                     ByRef SVL() As Double, ByRef SVR() As Double, ByRef THETArad As Double,
                                                     ByRef XlimLglobal As Double, ByRef XlimRglobal As Double,
-                                                    ByRef TempUserCode As General_SoilCode, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
+                                                    ByRef TempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCase1 As Integer, ByRef tempECHO As String,
                                                     ByRef DR_Side As Integer, ByRef UseStandardFactorB As Boolean,
                                                     ByRef StandardFactor As Double, ByRef MySpaceS As String)
 
@@ -238,7 +238,7 @@ Partial Module MOD_DeepCalculator
 
         End Function
 
-        Public Overloads Shared Function StageSurfacePointsAreHorizontal(ByRef S() As Dpoint, ByRef xL As Double,
+        Public Overloads Shared Function StageSurfacePointsAreHorizontal(ByRef S() As GraphDrawing2.DataPoint, ByRef xL As Double,
                                         ByRef xR As Double, ByRef z As Double) As Boolean
             ' An empty range counts as horizontal; elevations are compared at 4 decimals.
             StageSurfacePointsAreHorizontal = True
@@ -577,7 +577,7 @@ Partial Module MOD_DeepCalculator
         Public Overloads Shared Sub LineLoad_ApplyToWallWithDistributionAngle(ByRef L As LineLoads.LineLoad, ByRef MyW As WallResults,
             ByRef ST As MOD_StageClass.Stage, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
             ByVal THETAdegV As Double, ByRef MyLF As Double, ByRef OptConsiderSoilPHI As Double,
-            ByRef tempUserCode As General_SoilCode, ByRef OptUseElasticToSVE As Boolean,
+            ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef OptUseElasticToSVE As Boolean,
             ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil), ByRef OptDistApproach As Integer,
             ByRef MyWi As WallInstance, ByRef P3 As Project3D_Deep)
 

@@ -111,7 +111,7 @@ Partial Module MOD_DesignSection
 
             x.WriteStartElement("WaterData")
             x.WriteAttributeString("ID", "ALL")
-            MODwater.WaterToXML(x, Water, "General")
+            WaterToXML(x, Water, "General")
             x.WriteEndElement() '"WaterData"
         End Sub
         Sub ReadAllWaterDataFromXML(ByRef XL As System.Xml.XmlNode, ByRef W As GroundWater, ByRef DS As DesignSection, ByRef WL As List(Of GroundWaterStageData))
@@ -120,7 +120,7 @@ Partial Module MOD_DesignSection
                     Case "Number" 'Is 3D
                         Dim UBound As Integer = XN.InnerText
                     Case "Water" 'AND If it is not a 3D object the ID=1
-                        MODwater.WaterFromXML(XN, W, DS, WL)
+                        WaterFromXML(XN, W, DS, WL)
                     Case Else
                 End Select
             Next
@@ -220,7 +220,7 @@ Partial Module MOD_DesignSection
                         UBound = XN.InnerText
                     Case "Surcharge"
                         Dim id As Integer = XN.Attributes("ID").InnerText
-                        Dim MySurcharge As New MOD_Surcharges.Surcharge
+                        Dim MySurcharge As New Surcharge
                         MySurcharge.ReadFromXML(XN)
                         Surcharges.Add(MySurcharge)
                     Case Else
@@ -306,7 +306,7 @@ Partial Module MOD_DesignSection
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "Footing", "GENNAME" 'a footing object
-                        Dim myFooting As New MOD_Footings.Footing(False)
+                        Dim myFooting As New Footing(False)
                         myFooting.ReadXML(XN)
                         Footings.Add(myFooting)
 
@@ -324,7 +324,7 @@ Partial Module MOD_DesignSection
             x.WriteAttributeString("ID", UBound)
             x.WriteElementString("Number", UBound)
             For I = 0 To UBound
-                ModMain.StageToXML(x, Stages(I), I)
+                StageToXML(x, Stages(I), I)
             Next I
             x.WriteEndElement() '"Stages"
         End Sub
@@ -341,8 +341,8 @@ Partial Module MOD_DesignSection
                         ReDim Stages(UBound)
                     Case "Stage"
                         Dim ID As Integer = XN.Attributes("ID").InnerText
-                        Stages(ID) = New MOD_StageClass.Stage
-                        ModMain.StageFromXML(XN, Stages(ID))
+                        Stages(ID) = New Stage
+                        StageFromXML(XN, Stages(ID))
                 End Select
             Next XN
         End Sub
@@ -353,16 +353,16 @@ Partial Module MOD_DesignSection
             Dim i1 As Integer
 
             x.WriteStartElement("SPTrecords")
-            If MOD_3D_Project.Project3D.SPT_Records Is Nothing Then
+            If Project3D.SPT_Records Is Nothing Then
             Else
-                UB = MOD_3D_Project.Project3D.SPT_Records.Count - 1
+                UB = Project3D.SPT_Records.Count - 1
             End If
             x.WriteAttributeString("ID", UB)
             x.WriteElementString("Number", UB)
 
             If UB >= 0 Then
                 For i1 = 0 To UB
-                    MOD_3D_Project.Project3D.SPT_Records(i1).WriteToXML(x, i1)
+                    Project3D.SPT_Records(i1).WriteToXML(x, i1)
                 Next i1
             End If
 
@@ -380,16 +380,16 @@ Partial Module MOD_DesignSection
 
             x.WriteStartElement("CPTrecords")
 
-            If MOD_3D_Project.Project3D.CPTlogs Is Nothing Then
+            If Project3D.CPTlogs Is Nothing Then
             Else
-                UB = MOD_3D_Project.Project3D.CPTlogs.Count - 1
+                UB = Project3D.CPTlogs.Count - 1
             End If
             x.WriteElementString("Number", UB)
 
 
             If UB >= 0 Then
                 For i1 = 0 To UB
-                    MOD_3D_Project.Project3D.CPTlogs(i1).WriteToXML(x, i1)
+                    Project3D.CPTlogs(i1).WriteToXML(x, i1)
                 Next i1
             End If
 
@@ -403,16 +403,16 @@ Partial Module MOD_DesignSection
             Dim i1 As Integer
 
             x.WriteStartElement("DCP_Records")
-            If MOD_3D_Project.Project3D.DCP_Records Is Nothing Then
+            If Project3D.DCP_Records Is Nothing Then
             Else
-                UB = MOD_3D_Project.Project3D.DCP_Records.Count - 1
+                UB = Project3D.DCP_Records.Count - 1
             End If
             x.WriteAttributeString("ID", UB)
             x.WriteElementString("Number", UB)
 
             If UB >= 0 Then
                 For i1 = 0 To UB
-                    MOD_3D_Project.Project3D.DCP_Records(i1).WriteToXML(x, i1)
+                    Project3D.DCP_Records(i1).WriteToXML(x, i1)
                 Next i1
             End If
 
@@ -427,15 +427,15 @@ Partial Module MOD_DesignSection
             Dim i1 As Integer
 
 
-            MOD_3D_Project.Project3D.SPT_Records.Clear()
+            Project3D.SPT_Records.Clear()
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "Number"
                         Dim UB As Integer = XN.InnerText
                     Case "SPT_Record"
                         i1 = XN.Attributes("ID").InnerText
-                        MOD_3D_Project.Project3D.SPT_Records.Add(New SPT_Record)
-                        MOD_3D_Project.Project3D.SPT_Records(i1).ReadFromXML(XN)
+                        Project3D.SPT_Records.Add(New SPT_Record)
+                        Project3D.SPT_Records(i1).ReadFromXML(XN)
                 End Select
             Next XN
         End Sub
@@ -446,13 +446,13 @@ Partial Module MOD_DesignSection
         Sub ReadAllCPTrecords(ByRef XL As System.Xml.XmlNode)
 
 
-            MOD_3D_Project.Project3D.CPTlogs.Clear()
+            Project3D.CPTlogs.Clear()
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "CPTlog"
-                        MOD_3D_Project.Project3D.CPTlogs.Add(New CPTlog(0))
-                        Dim UB As Integer = MOD_3D_Project.Project3D.CPTlogs.Count - 1
-                        MOD_3D_Project.Project3D.CPTlogs(UB).ReadFromXML(XN)
+                        Project3D.CPTlogs.Add(New CptAnalysis.CptSounding(0))
+                        Dim UB As Integer = Project3D.CPTlogs.Count - 1
+                        Project3D.CPTlogs(UB).ReadFromXML(XN)
                 End Select
             Next XN
         End Sub
@@ -461,13 +461,13 @@ Partial Module MOD_DesignSection
         ''' </summary>
         Sub ReadAllDCPrecords(ByRef XL As System.Xml.XmlNode)
 
-            MOD_3D_Project.Project3D.DCP_Records.Clear()
+            Project3D.DCP_Records.Clear()
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "DCP_Record"
                         Dim myDCP_Record As New DCP_Record
                         myDCP_Record.ReadFromXML(XN)
-                        MOD_3D_Project.Project3D.DCP_Records.Add(myDCP_Record)
+                        Project3D.DCP_Records.Add(myDCP_Record)
                     Case Else
                 End Select
             Next XN
@@ -482,16 +482,16 @@ Partial Module MOD_DesignSection
 
             x.WriteStartElement("LoadTestRecords")
 
-            If MOD_LoadTest.LoadTestRecords Is Nothing Then
+            If LoadTestRecords Is Nothing Then
             Else
-                UB = MOD_LoadTest.LoadTestRecords.GetUpperBound(0)
+                UB = LoadTestRecords.GetUpperBound(0)
             End If
             x.WriteAttributeString("ID", UB)
             x.WriteElementString("Number", UB)
 
             If UB >= 0 Then
                 For i1 = 0 To UB
-                    MOD_LoadTest.LoadTestRecords(i1).WriteToXML(x, i1)
+                    LoadTestRecords(i1).WriteToXML(x, i1)
                 Next i1
             End If
 
@@ -505,17 +505,17 @@ Partial Module MOD_DesignSection
         Sub ReadAllLoadTestRecords(ByRef XL As System.Xml.XmlNode)
             Dim i1 As Integer
 
-            MOD_LoadTest.LoadTestRecords = Nothing
+            LoadTestRecords = Nothing
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "Number"
                         Dim UB As Integer
                         UB = XN.InnerText
-                        ReDim MOD_LoadTest.LoadTestRecords(UB)
+                        ReDim LoadTestRecords(UB)
                     Case "LoadTestRecord"
                         i1 = XN.Attributes("ID").InnerText
-                        MOD_LoadTest.LoadTestRecords(i1) = New MOD_LoadTest.LoadTest
-                        MOD_LoadTest.LoadTestRecords(i1).ReadFromXML(XN)
+                        LoadTestRecords(i1) = New LoadTest
+                        LoadTestRecords(i1).ReadFromXML(XN)
                 End Select
             Next XN
         End Sub
@@ -528,16 +528,16 @@ Partial Module MOD_DesignSection
 
             x.WriteStartElement("LateralLoadTestRecords")
 
-            If MOD_LoadTest.LoadTestRecordsLat Is Nothing Then
+            If LoadTestRecordsLat Is Nothing Then
             Else
-                UB = MOD_LoadTest.LoadTestRecordsLat.GetUpperBound(0)
+                UB = LoadTestRecordsLat.GetUpperBound(0)
             End If
             x.WriteAttributeString("ID", UB)
             x.WriteElementString("Number", UB)
 
             If UB >= 0 Then
                 For i1 = 0 To UB
-                    MOD_LoadTest.LoadTestRecordsLat(i1).WriteToXML(x, i1)
+                    LoadTestRecordsLat(i1).WriteToXML(x, i1)
                 Next i1
             End If
 
@@ -550,17 +550,17 @@ Partial Module MOD_DesignSection
         Sub ReadAllLateralLoadTestRecords(ByRef XL As System.Xml.XmlNode)
             Dim i1 As Integer
 
-            MOD_LoadTest.LoadTestRecordsLat = Nothing
+            LoadTestRecordsLat = Nothing
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "Number"
                         Dim UB As Integer
                         UB = XN.InnerText
-                        ReDim MOD_LoadTest.LoadTestRecordsLat(UB)
+                        ReDim LoadTestRecordsLat(UB)
                     Case "LoadTestRecord"
                         i1 = XN.Attributes("ID").InnerText
-                        MOD_LoadTest.LoadTestRecordsLat(i1) = New MOD_LoadTest.LoadTest
-                        MOD_LoadTest.LoadTestRecordsLat(i1).ReadFromXML(XN)
+                        LoadTestRecordsLat(i1) = New LoadTest
+                        LoadTestRecordsLat(i1).ReadFromXML(XN)
                 End Select
             Next XN
         End Sub
@@ -665,7 +665,7 @@ Partial Module MOD_DesignSection
         ''' Returns True when every point has exactly the same Y. There is no tolerance, so 1.0 and
         ''' 1.0000001 count as different. An array with one point, or none, counts as level.
         ''' </summary>
-        Function CheckSurfaceIsLevel(ByRef S() As Dpoint) As Boolean
+        Function CheckSurfaceIsLevel(ByRef S() As GraphDrawing2.DataPoint) As Boolean
 
             'Verify if the surface is level
             CheckSurfaceIsLevel = False

@@ -19,7 +19,7 @@ Partial Module MOD_DesignSection
             End Try
         End Sub
 
-        Public Sub MoveSurfaceEL(ByRef S() As Dpoint, ByRef DZ As Double)
+        Public Sub MoveSurfaceEL(ByRef S() As GraphDrawing2.DataPoint, ByRef DZ As Double)
             Try
                 Dim I As Integer
                 ' An empty array has upper bound -1, so nothing moves. Every point shifts by the
@@ -49,7 +49,7 @@ Partial Module MOD_DesignSection
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim K As Integer = DS.Return_UserCodeIndex()
-                    Dim TMP_SC As New General_SoilCode(0)
+                    Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                     DS.Return_TempUserCode(MyN, K, TMP_SC)
                     ' The temporary user code is read at case 0 and combination 0 only.
                     FS = TMP_SC.PileR(2).GammaB(0)
@@ -82,7 +82,7 @@ Partial Module MOD_DesignSection
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim K As Integer = DS.Return_UserCodeIndex()
-                    Dim TMP_SC As New General_SoilCode(0)
+                    Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                     DS.Return_TempUserCode(MyN, K, TMP_SC)
                     FS = TMP_SC.PileR(2).GammaST(0)
                     F_Skin = TMP_SC.S(0).F_Qskin
@@ -153,7 +153,7 @@ Partial Module MOD_DesignSection
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim K As Integer = DS.Return_UserCodeIndex()
-                    Dim TMP_SC As New General_SoilCode(0)
+                    Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                     DS.Return_TempUserCode(MyN, K, TMP_SC)
                     If TMP_SC.S(0).RiskBasedMethodForPileCapacity > 0 Then
                         Return 1 / HA.Return_PHI_g_ULT(HA.RiskSettings, TMP_SC.S(0).RiskBasedMethodForPileCapacity)
@@ -234,7 +234,7 @@ Partial Module MOD_DesignSection
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim K As Integer = DS.Return_UserCodeIndex()
-                    Dim TMP_SC As New General_SoilCode(0)
+                    Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                     DS.Return_TempUserCode(MyN, K, TMP_SC)
                     If Not TMP_SC.HasAASHTOdefs Then
                         Select Case PILE_TYPE
@@ -296,7 +296,7 @@ Partial Module MOD_DesignSection
             End If
             If DS.Stages(MyN).UseMultipleCodes Then
                 Dim K As Integer = DS.Return_UserCodeIndex()
-                Dim TMP_SC As New General_SoilCode(0)
+                Dim TMP_SC As New SoilCodeDefaults.SoilCodeSet(0)
                 DS.Return_TempUserCode(MyN, K, TMP_SC)
                 If Not TMP_SC.HasAASHTOdefs Then
                     Select Case PILE_TYPE
@@ -539,7 +539,7 @@ Partial Module MOD_DesignSection
 #End Region
 #Region "Results"
 #Region "Lateral analysis"
-        Public Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef MyN As Integer, ByRef SP As Pile, ByRef MyDrawResults() As Boolean, ByRef MyG As GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef OptShowAxistype As Integer)
+        Public Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef MyN As Integer, ByRef SP As Pile, ByRef MyDrawResults() As Boolean, ByRef MyG As GraphDrawing2.GraphSettings, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef OptShowAxistype As Integer)
             ' iC ends as the number of selected panels minus one, so -1 means nothing is drawn.
             ' Flags 44 and 48 share a single panel. MyDrawResults needs at least 53 entries.
             Dim iC As Integer = -1

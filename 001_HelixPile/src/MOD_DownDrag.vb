@@ -31,7 +31,7 @@ Module MOD_DownDrag
         Public SettlementApproach As Integer
         Public Const SettlementApproach_UserDefined As Integer = 0
         Public Const SettlementApproach_DesignSectionCalculated As Integer = 1
-        Public DP As New List(Of Dpoint)
+        Public DP As New List(Of GraphDrawing2.DataPoint)
 
         Public InitialDepth As Double
         Public TOL As Double = 5
@@ -49,7 +49,7 @@ Module MOD_DownDrag
             DD.InitialDepth = Me.InitialDepth
             DD.TOL = Me.TOL 
             For Each p1 In Me.DP
-                DD.DP.Add(New Dpoint With {.X = p1.X, .Y = p1.Y})
+                DD.DP.Add(New GraphDrawing2.DataPoint With {.X = p1.X, .Y = p1.Y})
             Next
 
             Return DD
@@ -111,12 +111,12 @@ Module MOD_DownDrag
             End If
 
 
-            For Each p1 As DPoint In DP
+            For Each p1 As GraphDrawing2.DataPoint In DP
                 p1.X *= u.L
                 p1.Y *= u.D
             Next
             If DoRound Then
-                For Each p1 As DPoint In DP
+                For Each p1 As GraphDrawing2.DataPoint In DP
                     p1.X = Math.Round(p1.X, u.rL)
                     ' Settlements keep one more decimal than the unit's standard rounding.
                     p1.Y = Math.Round(p1.Y, u.rD + 1)
@@ -158,7 +158,7 @@ Module MOD_DownDrag
         ''' Returns an empty group when downdrag is ignored, or when no point lies at or below
         ''' DA.EL. In those cases iNeutralZone is left unchanged.
         ''' </summary>
-        Public Shared Function GenerateDownDragLoads(ByRef DA As DownDragAnalysisSettings, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal OptAdjustShaftSprings As Boolean, ByRef iNeutralZone As Integer, ByRef HRES As HelicalPileResults, ByRef MyN As Integer, ByRef PA As PileAnalysisCalculator, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyAxLoads As LoadGroup, ByRef MyTrapLoads As TrapLoadGroup, ByRef tempUserCode As General_SoilCode, ByRef P3 As Project3D_Deep) As TrapLoadGroup
+        Public Shared Function GenerateDownDragLoads(ByRef DA As DownDragAnalysisSettings, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal OptAdjustShaftSprings As Boolean, ByRef iNeutralZone As Integer, ByRef HRES As HelicalPileResults, ByRef MyN As Integer, ByRef PA As PileAnalysisCalculator, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyAxLoads As LoadGroup, ByRef MyTrapLoads As TrapLoadGroup, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As Project3D_Deep) As TrapLoadGroup
             Dim TrapLoadsDD As New TrapLoadGroup
             Dim L_UseStartDownDrag As Double
             Dim iNeutral As Integer = -1
@@ -230,7 +230,7 @@ Module MOD_DownDrag
         ''' </summary>
         Public Shared Function GenerateTrapezoidalLoadGroupForDownDrag(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef Lneutral As Double) As TrapLoadGroup
             Dim TRPGrDD As New TrapLoadGroup
-            Dim MyTrapLoadList As New List(Of BasicLoadTrap)
+            Dim MyTrapLoadList As New List(Of Loads.StagedLoad)
             MyTrapLoadList = GenerateTrapezoidalLoadListForDownDrag(STRP, Lneutral)
             If MyTrapLoadList IsNot Nothing Then
                 TRPGrDD.myLoads.AddRange(MyTrapLoadList)
@@ -243,7 +243,7 @@ Module MOD_DownDrag
         ''' Lz is the straight-line distance of each point from point 0. For example, points (0,0,0)
         ''' and (3,0,-4) are 5 apart.
         ''' </summary>
-        Public Shared Function GenerateTrapezoidalLoadListForDownDrag(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef Lneutral As Double) As List(Of BasicLoadTrap)
+        Public Shared Function GenerateTrapezoidalLoadListForDownDrag(ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef Lneutral As Double) As List(Of Loads.StagedLoad)
             Dim MYN As Integer = STRP.tf_shaft.GetUpperBound(0)
             Dim Lz(MYN) As Double
             For i As Integer = 0 To MYN
@@ -256,10 +256,10 @@ Module MOD_DownDrag
             ' No segment lies above Lneutral, so there is nothing to load.
             If iStart <= 0 Then Return Nothing
 
-            Dim MyLoadList As New List(Of BasicLoadTrap)
+            Dim MyLoadList As New List(Of Loads.StagedLoad)
             Dim dx As Double
             For i As Integer = 1 To iStart
-                Dim MyLoad As New BasicLoadTrap
+                Dim MyLoad As New Loads.StagedLoad
                 MyLoad.IsSameAllStages = True
                 MyLoad.ResetStages(0)
                 MyLoad.Li(0) = Lz(i - 1)
@@ -284,7 +284,7 @@ Module MOD_DownDrag
         ''' with the axial force at the tip. Returns the point index, or -1 if the tip curve lookup
         ''' fails or no match is found within the iteration limit.
         ''' </summary>
-        Public Shared Function UnifiedMethod(ByRef HRES As HelicalPileResults, ByRef MyN As Integer, ByRef Depth0 As Double, ByRef PA As PileAnalysisCalculator, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyAxLoads As LoadGroup, ByRef MyTrapLoads As TrapLoadGroup, ByRef tempUserCode As General_SoilCode, ByRef P3 As Project3D_Deep) As Integer
+        Public Shared Function UnifiedMethod(ByRef HRES As HelicalPileResults, ByRef MyN As Integer, ByRef Depth0 As Double, ByRef PA As PileAnalysisCalculator, ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings, ByRef MyAxLoads As LoadGroup, ByRef MyTrapLoads As TrapLoadGroup, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef P3 As Project3D_Deep) As Integer
             Dim firstTryDepth As Double = Depth0
             ' The first trial depth is never shallower than SP.Lfree + 1.
             firstTryDepth = Math.Max(firstTryDepth, SP.Lfree + 1) ' lfree is measured upwards, so below pulez30 no st pt should exist 

@@ -7,7 +7,7 @@ Module MOD_FootingSettlements
     ''' compression. The order matters: p and q need all six increments, FindFailurePt needs p and
     ''' q, and ElementSettlement needs ptf.
     ''' </summary>
-    Public Sub SetSoilElemIncrement(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As MOD_BoringClass.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of MODsoils.Soil),
+    Public Sub SetSoilElemIncrement(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                     ByRef P As List(Of SimplePointLoad), ByRef BottomEL As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef FC As FootingSettlementCalculator,
                                     ByRef OptUseBearingLimit As Boolean, ByRef OptConsiderOnlyPositiveIncrement As Boolean, ByRef LoadMethod As Integer, qExpCorrectionMethod As Integer, qRatio As Double,
                                     ByRef Soils As List(Of MODsoils.Soil))
@@ -41,7 +41,7 @@ Module MOD_FootingSettlements
     ''' Stores the vertical stress increase under the ultimate loads. ElementSettlement uses it as
     ''' the bearing limit of the element.
     ''' </summary>
-    Public Sub SetQultVerticalStressConditions(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As MOD_BoringClass.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of MODsoils.Soil),
+    Public Sub SetQultVerticalStressConditions(ByRef c As SimpleSoilCol, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef zSurface As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                ByRef Pult As List(Of SimplePointLoad), ByRef BottomEL As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef FC As FootingSettlementCalculator,
                                                ByRef OptConsiderPosStress As Boolean, ByRef LoadMethod As Integer, OptConsiderDepthLim As Double, ByRef Zlim As Double, ByRef qADD As Double, ByRef qSlope As Double)
         c.dsv_qBearingCap = FC.StressSzIncreaseAtPoint(x, y, c.z, B, zSurface, MySoils, Pult, BottomEL, DS, OptConsiderPosStress, LoadMethod)
@@ -81,11 +81,11 @@ Module MOD_FootingSettlements
                                     Optional ByRef nMax As Integer = 20) As MOD_HelicalPileResults.PYresponse
 
             'set soil transition condition
-            Dim tempUserCode As New MOD_SoilCodes.General_SoilCode
+            Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet
             Dim UniqueID As Integer = DS.Return_UserCodeIndex()
             MOD_SoilCodes.Reset_SoilCode(tempUserCode)
             DS.Return_TempUserCode(MyN, UniqueID, tempUserCode)
-            Dim B As New MOD_BoringClass.Boring(False)
+            Dim B As New BoringHelpers.Boring(False)
             B = DS.BoringAtX(x, MyN, MySoils)
 
             Dim MyQ As MOD_HelicalPileResults.PYresponse 'This holds the settlement-load response ready to build 
@@ -152,11 +152,11 @@ Module MOD_FootingSettlements
         End Function
         Public Function SetLateralK(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection) As Double
             'set soil transition condition
-            Dim tempUserCode As New MOD_SoilCodes.General_SoilCode
+            Dim tempUserCode As New SoilCodeDefaults.SoilCodeSet
             Dim UniqueID As Integer = DS.Return_UserCodeIndex()
             MOD_SoilCodes.Reset_SoilCode(tempUserCode)
             DS.Return_TempUserCode(MyN, UniqueID, tempUserCode)
-            Dim B As New MOD_BoringClass.Boring(False)
+            Dim B As New BoringHelpers.Boring(False)
             B = DS.BoringAtX(x, MyN, MySoils)
 
             Dim MySL As MODsoils.Soil = ModMain.SoilAt_XYZ(MyN, x, F.z, DS, B, MySoils, tempUserCode, True, False, False, False, MOD_3D_Project.Project3D)
@@ -242,8 +242,8 @@ Module MOD_FootingSettlements
         ''' Returns the footing settlement at one load step for the column at x, y. P is the current
         ''' load set and Pult the ultimate one.
         ''' </summary>
-        Public Function SettlementFromLoadList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As MOD_BoringClass.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef P As List(Of SimplePointLoad), ByRef BottomEL As Double,
-                                               ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode, ByRef Pult As List(Of SimplePointLoad), ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, OptConsiderBelowInf As Boolean,
+        Public Function SettlementFromLoadList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef P As List(Of SimplePointLoad), ByRef BottomEL As Double,
+                                               ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef Pult As List(Of SimplePointLoad), ByRef OptUseBearingLimit As Boolean, ByRef LoadMethod As Integer, OptConsiderBelowInf As Boolean,
                                                 ByRef Zfoot As Double, ByRef Bwidth As Double, ByRef qBearing As Double, OptCorrectionModeEXP As Integer, ByRef qBearRatio As Double) As Double
             'initialize the MySC with the soil column elements
             Dim OptOnlyPosQincrement As Boolean = True 'flag to indicate that only positive stress increments are considered in the model. false would add up both unloading and loading increments
@@ -338,8 +338,8 @@ Module MOD_FootingSettlements
         ''' Elements cover every boring layer from EL(1) down, not only below the footing. The
         ''' stress routines give zero vertical increase to elements at or above the loads.
         ''' </summary>
-        Public Function SetListOfSoilsColElements(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As MOD_BoringClass.Boring, ByRef bottomEL As Double,
-                                               ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As MOD_SoilCodes.General_SoilCode) As List(Of SimpleSoilCol)
+        Public Function SetListOfSoilsColElements(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef B As BoringHelpers.Boring, ByRef bottomEL As Double,
+                                               ByRef DS As MOD_DesignSection.DesignSection, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet) As List(Of SimpleSoilCol)
             'Start from the footing bottom and write all the soil column elements
             Dim val As New List(Of SimpleSoilCol)
             Dim Zmax As Double
@@ -358,7 +358,7 @@ Module MOD_FootingSettlements
             Return val
         End Function
         Private Sub AddSoilColElementsToList(ByRef MyN As Integer, ByRef x As Double, ByRef y As Double, ByRef MySoils As List(Of MODsoils.Soil), ByRef val As List(Of SimpleSoilCol), ByRef EL1 As Double, ByRef EL2 As Double, ByRef iL As Integer,
-                                             ByRef B As MOD_BoringClass.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As MOD_SoilCodes.General_SoilCode)
+                                             ByRef B As BoringHelpers.Boring, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet)
             Dim H As Double = EL1 - EL2
             If H > 0 Then
                 ' Integer conversion rounds, and DELTAZ must be positive. Example: H 5 and DELTAZ
@@ -401,7 +401,7 @@ Module MOD_FootingSettlements
                 Next
             End If
         End Sub
-        Public Function StressSzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As MOD_BoringClass.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressSzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                 ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                 ByRef DS As MOD_DesignSection.DesignSection, ConsiderOnlyPositiveIncrement As Boolean, LoadMethod As Integer) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -448,7 +448,7 @@ Module MOD_FootingSettlements
             Return TotalSigmaDef
         End Function
 
-        Public Function StressSxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As MOD_BoringClass.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressSxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                 ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                      ByRef DS As MOD_DesignSection.DesignSection, ConsiderDirection As Integer, ByRef METHOD As Integer) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -545,7 +545,7 @@ Module MOD_FootingSettlements
             End Select
             Return TotalSigmaDef
         End Function
-        Public Function StressSyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As MOD_BoringClass.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressSyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                 ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                      ByRef DS As MOD_DesignSection.DesignSection, ByRef ConsiderDirection As Integer, ByRef METHOD As Integer) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -638,7 +638,7 @@ Module MOD_FootingSettlements
             End Select
             Return TotalSigmaDef
         End Function
-        Public Function StressTxyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As MOD_BoringClass.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressTxyIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                      ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                      ByRef DS As MOD_DesignSection.DesignSection) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -660,7 +660,7 @@ Module MOD_FootingSettlements
 
             Return TotalSigmaDef
         End Function
-        Public Function StressTyzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As MOD_BoringClass.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressTyzIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                  ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                  ByRef DS As MOD_DesignSection.DesignSection) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -682,7 +682,7 @@ Module MOD_FootingSettlements
 
             Return TotalSigmaDef
         End Function
-        Public Function StressTzxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As MOD_BoringClass.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
+        Public Function StressTzxIncreaseAtPoint(ByRef x As Double, ByRef y As Double, ByRef z As Double, ByRef B As BoringHelpers.Boring, ByRef Zsur As Double, ByRef MySoils As List(Of MODsoils.Soil),
                                                  ByRef PL As List(Of SimplePointLoad), ByRef BottomEL As Double,
                                                  ByRef DS As MOD_DesignSection.DesignSection) As Double
             'calculates the total stress def change at a given x, y and z given a load matrix.
@@ -708,7 +708,7 @@ Module MOD_FootingSettlements
         ''' Compression of one element under the vertical increment DQZ. Tension returns 0; stresses
         ''' within the past maximum use Eur; stresses beyond it use E or the hyperbolic model.
         ''' </summary>
-        Public Function ElementSettlement(ByRef c As SimpleSoilCol, ByRef DQZ As Double, ByRef MyI As ProjectInformation, ByRef MySL As MODsoils.Soil,
+        Public Function ElementSettlement(ByRef c As SimpleSoilCol, ByRef DQZ As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MySL As MODsoils.Soil,
                                           ByRef OptUseBearingLim As Boolean, ByRef OptExpAdjustMethod As Integer, ByRef qRatio As Double, ByRef Soils As List(Of MODsoils.Soil)) As Double
             Dim SigSum As Double = c.sv + DQZ
             If SigSum < 0 Then
@@ -788,7 +788,7 @@ Module MOD_FootingSettlements
         ''' A zero or negative modulus gives no settlement rather than a division by zero. Example:
         ''' q 50, DL 0.5, E 5000 gives 0.005 times ConvLD.
         ''' </summary>
-        Public Function DeltaElastic(ByRef c As SimpleSoilCol, ByRef E As Double, ByRef q As Double, ByRef MyI As ProjectInformation) As Double
+        Public Function DeltaElastic(ByRef c As SimpleSoilCol, ByRef E As Double, ByRef q As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
             If E > 0 Then
                 Return q * c.DL / E * MyI.ConvLD
             Else
@@ -848,11 +848,11 @@ Module MOD_FootingSettlements
                 c.q = rCirc2
             End If
         End Sub
-        Public Function FindFailurePt(ByRef c As SimpleSoilCol, ByRef UseABS As Boolean) As Dpoint
+        Public Function FindFailurePt(ByRef c As SimpleSoilCol, ByRef UseABS As Boolean) As GraphDrawing2.DataPoint
             'get the mohr circle and find the YY of the failure plane conditions
             'First find the slope
             'y=m(x-x0)+y0
-            Dim FailurePt As Dpoint
+            Dim FailurePt As GraphDrawing2.DataPoint
             'special case when condition is near point p, then just use the surface Qcondition Ct
             If c.p = c.p0 Then
                 FailurePt.X = c.p
@@ -954,7 +954,7 @@ Module MOD_FootingSettlements
         Public q As Double
         Public mqX As Double
         Public mqY As Double
-        Public ptf As Dpoint
+        Public ptf As GraphDrawing2.DataPoint
         Public PHIrad As Double
         Public c As Double
         Public v As Double

@@ -202,7 +202,7 @@ Partial Module MOD_Footings
                 Piles(i).ResetDetailedSection()
             Next
         End Sub
-        Public Sub DrawSideViewPiles(ByRef g As Graphics, ByRef MyG As GraphSetting, ByVal MyN As Integer, ByVal Xo As Double, ByVal Yo As Double, ByRef MyI As ProjectInformation, ByRef NHsections As List(Of Object), ByRef HA() As Helical_Anchor, ByVal ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font, ByRef ResultOpt As Integer, ByRef OptConsiderYlims As Boolean, ByRef y1min As Double, ByRef y1Max As Double, ByVal ShowPileNames As Boolean)
+        Public Sub DrawSideViewPiles(ByRef g As Graphics, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Double, ByVal Yo As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef NHsections As List(Of Object), ByRef HA() As Helical_Anchor, ByVal ShowTransparentB As Boolean, ByRef TranLevel As Integer, ByRef MyFont As Font, ByRef ResultOpt As Integer, ByRef OptConsiderYlims As Boolean, ByRef y1min As Double, ByRef y1Max As Double, ByVal ShowPileNames As Boolean)
             Dim i As Integer
             If OptConsiderYlims Then
                 For i = 0 To Piles.Count - 1
@@ -240,12 +240,12 @@ Partial Module MOD_Footings
             Return MyList
         End Function
         Public Function IsWithinZone(ByRef xWall As Double, ByRef yWall As Double, ByRef THETAdeg As Double, ByRef PlusZone As Double, ByRef MinusZone As Double) As Boolean
-            Dim PointA, PointB As Node3D
+            Dim PointA, PointB As SlabReinforcement.SlabPoint
             ' The strip edges are offset perpendicular to the wall direction, by PlusZone on one
             ' side and MinusZone on the other.
             PointA = OffSetNode(xWall, yWall, 0, PlusZone, THETAdeg + 90, 0)
             PointB = OffSetNode(xWall, yWall, 0, -MinusZone, THETAdeg + 90, 0)
-            Dim MyNodes As List(Of Node3D)
+            Dim MyNodes As List(Of SlabReinforcement.SlabPoint)
             Dim ang As Double
             ' The plan outline used here is always the Bx by By rectangle, whatever Shape is.
             MyNodes = ReturnPlanNodeList(0)
@@ -272,19 +272,19 @@ Partial Module MOD_Footings
                 Return True
             End If
         End Function
-        Public Function ReturnPlanNodeList(ByRef MyN As Integer) As List(Of Node3D)
-            Dim MyList As New List(Of Node3D)
+        Public Function ReturnPlanNodeList(ByRef MyN As Integer) As List(Of SlabReinforcement.SlabPoint)
+            Dim MyList As New List(Of SlabReinforcement.SlabPoint)
             ' Corners of the Bx by By rectangle, rotated by THETA about the footing center; MyN
             ' does not affect the result.
-            MyList.Add(New Node3D With {.X = x + Bx / 2, .Y = y - By / 2, .Z = z})
-            MyList.Add(New Node3D With {.X = x + Bx / 2, .Y = y + By / 2, .Z = z})
-            MyList.Add(New Node3D With {.X = x - Bx / 2, .Y = y + By / 2, .Z = z})
-            MyList.Add(New Node3D With {.X = x - Bx / 2, .Y = y - By / 2, .Z = z})
+            MyList.Add(New SlabReinforcement.SlabPoint With {.X = x + Bx / 2, .Y = y - By / 2, .Z = z})
+            MyList.Add(New SlabReinforcement.SlabPoint With {.X = x + Bx / 2, .Y = y + By / 2, .Z = z})
+            MyList.Add(New SlabReinforcement.SlabPoint With {.X = x - Bx / 2, .Y = y + By / 2, .Z = z})
+            MyList.Add(New SlabReinforcement.SlabPoint With {.X = x - Bx / 2, .Y = y - By / 2, .Z = z})
             Mod_Math.Rotate_CoordinatesMult(MyList, x, y, Mod_Math.RAD(THETA))
             Return MyList
         End Function
         Public Function ReturnPlanVertexList(ByRef MyN As Integer) As List(Of Vertex)
-            Dim MyNode As New List(Of Node3D)
+            Dim MyNode As New List(Of SlabReinforcement.SlabPoint)
             MyNode = ReturnPlanNodeList(MyN)
             Mod_Math.Rotate_CoordinatesMult(MyNode, x, y, Mod_Math.RAD(THETA))
             Dim MyL As New List(Of Vertex)
@@ -342,7 +342,7 @@ Partial Module MOD_Footings
                 Next j
             Next i
         End Sub
-        Public Sub AddListOfPilesAtPositions(ByRef localPOS As List(Of Node3D), ByRef PROTOTYPE_PILE As Helical_Pile, ByRef iP1 As Integer)
+        Public Sub AddListOfPilesAtPositions(ByRef localPOS As List(Of SlabReinforcement.SlabPoint), ByRef PROTOTYPE_PILE As Helical_Pile, ByRef iP1 As Integer)
             ' Subroutine/Function Description:
             ' Adds a list of piles at given positions relative to a reference coordinate.
             ' A copy of the prototype pile will be used as reference.
@@ -445,7 +445,7 @@ Partial Module MOD_Footings
                 F = Vx(MyN)
             ElseIf LoadingMode = 1 Then
                 For Each lg As LoadGroup In MyLoads
-                    For Each l As MOD_LoadGroup.BasicLoad In lg.MyLoads
+                    For Each l As Loads.BasicLoad In lg.MyLoads
                         ' A basic load counts only when active at this stage; the activity index
                         ' is clamped to the last entry of VAL.
                         If l.IsActive(Math.Min(MyN, l.VAL.Count - 1)) Then
@@ -453,7 +453,7 @@ Partial Module MOD_Footings
                         End If
                     Next
                 Next
-                For Each l As MOD_LineLoading.LinearLoad In MyLinearLoads
+                For Each l As LinearLoadModule.LinearLoad In MyLinearLoads
                     ' Linear loads with ForceType 1 add to X, 2 to Y and 0 to the axial load.
                     If l.ForceType = 1 Then
                         F += l.GetTotalLoad(MyN)
@@ -474,11 +474,11 @@ Partial Module MOD_Footings
                 F = Vy(MyN)
             ElseIf LoadingMode = 1 Then
                 For Each lg As LoadGroup In MyLoads
-                    For Each l As MOD_LoadGroup.BasicLoad In lg.MyLoads
+                    For Each l As Loads.BasicLoad In lg.MyLoads
                         F += l.FY(MyN)
                     Next
                 Next
-                For Each l As MOD_LineLoading.LinearLoad In MyLinearLoads
+                For Each l As LinearLoadModule.LinearLoad In MyLinearLoads
                     If l.ForceType = 2 Then
                         F += l.GetTotalLoad(MyN)
                     End If
@@ -497,13 +497,13 @@ Partial Module MOD_Footings
                 F = P(MyN)
             ElseIf LoadingMode = 1 Then
                 For Each lg As LoadGroup In MyLoads
-                    For Each l As MOD_LoadGroup.BasicLoad In lg.MyLoads
+                    For Each l As Loads.BasicLoad In lg.MyLoads
                         ' The stage index for FZ is clamped to the last entry of VAL, so stages
                         ' past the end reuse the last value.
                         F += l.FZ(Math.Min(MyN, l.VAL.Count - 1))
                     Next
                 Next
-                For Each l As MOD_LineLoading.LinearLoad In MyLinearLoads
+                For Each l As LinearLoadModule.LinearLoad In MyLinearLoads
                     If l.ForceType = 0 Then
                         F += l.GetTotalLoad(MyN)
                     End If

@@ -10,9 +10,9 @@ Partial Module MOD_Footings
         ''' origin (skipped when THETA is 0) and then shifted by the footing plan position x, y.
         ''' Elevation z is not involved.
         ''' </summary>
-        Public Function GetLoadGroupPlanCoordianate(ByRef L As LoadGroup) As Node3D
+        Public Function GetLoadGroupPlanCoordianate(ByRef L As LoadGroup) As SlabReinforcement.SlabPoint
 
-            Dim mynode As New Node3D
+            Dim mynode As New SlabReinforcement.SlabPoint
             mynode.X = L.X
             mynode.Y = L.Y
 
@@ -67,7 +67,7 @@ Partial Module MOD_Footings
         End Function
 
 
-        Public Function ReturnListOfInterectionsAlongLinePath(ByRef PTREF As NodeTools.NODE, ByRef ANGradref As Double) As List(Of Node3D)
+        Public Function ReturnListOfInterectionsAlongLinePath(ByRef PTREF As NodeTools.NODE, ByRef ANGradref As Double) As List(Of SlabReinforcement.SlabPoint)
 
             Dim ptx() As Double
             Dim pty() As Double
@@ -77,7 +77,7 @@ Partial Module MOD_Footings
             Dim nn As Integer
             nn = ptx.Count
 
-            Dim mylist As New List(Of Node3D)
+            Dim mylist As New List(Of SlabReinforcement.SlabPoint)
             'Generate long line covering all
             Dim MyDist As Double = 100000
             ' This builds a line through PTREF at ANGradref (radians), reaching 100000 each way.
@@ -104,7 +104,7 @@ Partial Module MOD_Footings
         End Function
 
 
-        Public Sub GenerateDetectionPathSideView(ByRef DSindex As Integer, ByRef yView As Double, ByRef MyG As GraphSetting, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyViewInfo As ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection, ByRef SCLLoad As Double)
+        Public Sub GenerateDetectionPathSideView(ByRef DSindex As Integer, ByRef yView As Double, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyViewInfo As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef SCLLoad As Double)
 
             'Helix/Pile/Anchor detectin path side view
 
@@ -168,7 +168,7 @@ Partial Module MOD_Footings
 
         End Sub
 
-        Public Sub GenerateDetectionPathTopView(ByRef DSindex As Integer, ByRef MyG As GraphSetting, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyViewInfo As ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection, ByRef SCLLoad As Double)
+        Public Sub GenerateDetectionPathTopView(ByRef DSindex As Integer, ByRef MyG As GraphDrawing2.GraphSettings, ByVal MyN As Integer, ByVal Xo As Integer, ByVal Yo As Integer, ByRef MyViewInfo As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByRef SCLLoad As Double)
 
 
             'Helix/Pile/Anchor detectin path plan view
@@ -229,12 +229,12 @@ Partial Module MOD_Footings
 
         End Sub
 
-        Public Overloads Function ReturnMinMaxPTSatVector(ByRef AngREF As Double) As List(Of Node3D)
+        Public Overloads Function ReturnMinMaxPTSatVector(ByRef AngREF As Double) As List(Of SlabReinforcement.SlabPoint)
 
             'In this function we have to compute the pts PTSATVECTOR to compute vertical line distance 
             'and then define if the column is opposite or just on one side
 
-            Dim PTSATVECTOR As List(Of Node3D)
+            Dim PTSATVECTOR As List(Of SlabReinforcement.SlabPoint)
             ' AngREF is in degrees and is converted for the line search.
             PTSATVECTOR = ReturnListOfInterectionsAlongLinePath(New NodeTools.NODE With {.X = Me.x, .Y = Me.y}, RAD(AngREF))
             If PTSATVECTOR.Count = 0 Then
@@ -266,12 +266,12 @@ Partial Module MOD_Footings
             If id2 < id1 Then SwapValues(id1, id2)
 
             'DO FINAL SORT ID1->Main direction or(MIN-Y)->(MAX,Y)
-            Dim PTSATVECTORreverse As New List(Of Node3D)
+            Dim PTSATVECTORreverse As New List(Of SlabReinforcement.SlabPoint)
             PTSATVECTORreverse.Add(PTSATVECTOR(id1).Clone)
             PTSATVECTORreverse.Add(PTSATVECTOR(id2).Clone)
             Dim ang2 As Double = RAD(AngREF)
 
-            Dim PTrotated As New List(Of Node3D)
+            Dim PTrotated As New List(Of SlabReinforcement.SlabPoint)
             PTrotated.Add(PTSATVECTOR(id1).Clone)
             PTrotated.Add(PTSATVECTOR(id2).Clone)
             If AngREF <> 0 Then
@@ -317,7 +317,7 @@ Partial Module MOD_Footings
             Return "Not defined"
         End Function
 
-        Public Function GeneratePileInputTable(ByRef MyI As ProjectInformation) As String(,)
+        Public Function GeneratePileInputTable(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
 
             Dim numberofColumns As Integer = Piles.Count
             ' There are 8 rows. Columns 0 and 1 are headers, followed by one column per pile; for
@@ -367,7 +367,7 @@ Partial Module MOD_Footings
                 Optional OptDrawMesh As Boolean = False, Optional MySlabFEMresults As Integer = 0, Optional LAT_RES As Integer = 0)
 
 
-            Dim MyGraph As New GraphSetting
+            Dim MyGraph As New GraphDrawing2.GraphSettings
             Dim NewScale As Double
 
             Dim Deltax As Double = 5
@@ -401,7 +401,7 @@ Partial Module MOD_Footings
                 Optional OptDrawMesh As Boolean = False, Optional MySlabFEMresults As Integer = 0, Optional LAT_RES As Integer = 0,
                                                 Optional ShowStrips As Boolean = False, Optional ShowTopR As Boolean = False, Optional ShowBotR As Boolean = False, Optional SlabResultVis As Integer = 0, Optional ShowRnames As Boolean = False)
 
-            Dim MyGraph As New GraphSetting
+            Dim MyGraph As New GraphDrawing2.GraphSettings
             Dim NewScale As Double
 
             Dim Deltax As Double = 5
@@ -430,8 +430,8 @@ Partial Module MOD_Footings
 
         Public Sub DrawReportSideView(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, ByRef MyWidth As Integer, ByRef MyHeight As Integer, ByRef yMin As Double, ByRef yMax As Double, ByRef DS As MOD_DesignSection.DesignSection, ByRef MyDrawResults() As Boolean, ByVal OptShowYY As Boolean)
 
-            Dim MyI As ProjectInformation = DS.ProjectInfo
-            Dim Myg As GraphSetting
+            Dim MyI As ProjectInfoHelper.ProjectInfo2 = DS.ProjectInfo
+            Dim Myg As GraphDrawing2.GraphSettings
             Dim Xmin As Double 'Left
             Dim Xmax As Double ' Right
             Dim xc As Integer
@@ -489,7 +489,7 @@ Partial Module MOD_Footings
             If Me.IsActive(MyN) Then
                 IsComb = True
                 'draw resutls FOR PILE CAP
-                Dim LIST_PILES_PLAN_VIEW As New List(Of MODgraphs.GraphSetting)
+                Dim LIST_PILES_PLAN_VIEW As New List(Of GraphDrawing2.GraphSettings)
                 Dim LIST_ANGLES_PLAN_VIEW As New List(Of Integer)
                 Dim Shapex As Integer = (MyWidth / 10)
                 Dim Shapey As Integer = (Shapex / 2)
@@ -506,7 +506,7 @@ Partial Module MOD_Footings
 
         End Sub
 
-        Public Function GenerateSingleLoadSummary(ByRef MyI As ProjectInformation) As String(,)
+        Public Function GenerateSingleLoadSummary(ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
 
             ' IsActive's upper bound gives columns 0 to ub+2. For example, IsActive(0 To 4) fills
             ' stage columns 2 to 6, and stages are labelled from 0.
@@ -568,7 +568,7 @@ Partial Module MOD_Footings
 
         End Function
 
-        Public Function GeneratePileStageSummary(ByRef MyN As Integer, ByRef MyI As ProjectInformation) As String(,)
+        Public Function GeneratePileStageSummary(ByRef MyN As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
 
             ' numberofColumns is the last pile index. Empty Piles returns Nothing. The table has 2
             ' header columns plus one per pile.
@@ -635,7 +635,7 @@ Partial Module MOD_Footings
         End Function
 
 
-        Public Function GeneratePileStageGroupFactorSummary(ByRef MyN As Integer, ByRef MyI As ProjectInformation) As String(,)
+        Public Function GeneratePileStageGroupFactorSummary(ByRef MyN As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As String(,)
 
             Dim numberofColumns As Integer = Me.Piles.Count - 1
 

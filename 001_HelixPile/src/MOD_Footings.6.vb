@@ -10,7 +10,7 @@ Partial Module MOD_Footings
         ''' Corners run (+Bx/2, -By/2), (-Bx/2, -By/2), (-Bx/2, +By/2), (+Bx/2, +By/2) around the
         ''' centre. For example x = 0, y = 0, Bx = 2, By = 4 gives (1,-2), (-1,-2), (-1,2), (1,2).
         ''' </summary>
-        Public Function ReturnAdjustedPath(ByRef xWall As Double, ByRef yWall As Double, ByRef THETAdeg As Double, ByRef MyN1 As Integer) As List(Of Node3D)
+        Public Function ReturnAdjustedPath(ByRef xWall As Double, ByRef yWall As Double, ByRef THETAdeg As Double, ByRef MyN1 As Integer) As List(Of SlabReinforcement.SlabPoint)
             Dim xP(3) As Double
             Dim yP(3) As Double
             xP(0) = x + Bx / 2
@@ -21,7 +21,7 @@ Partial Module MOD_Footings
             yP(1) = yP(0)
             yP(2) = y + By / 2
             yP(3) = yP(2)
-            Dim corners As List(Of Node3D)
+            Dim corners As List(Of SlabReinforcement.SlabPoint)
             Dim thetaRad As Double
             ' The footing's own THETA is applied about its centre first. Only after that are the
             ' points moved into the wall frame.
@@ -30,9 +30,9 @@ Partial Module MOD_Footings
                 Rotate_CoordinatesMult(xP, yP, x, y, thetaRad)
             End If
             If THETAdeg <> 0 Then TransformCoordinatesXref(xP, yP, xWall, yWall, THETAdeg, False)
-            corners = New List(Of Node3D)
+            corners = New List(Of SlabReinforcement.SlabPoint)
             For i = 0 To yP.GetUpperBound(0)
-                corners.Add(New Node3D With {.X = xP(i), .Y = yP(i), .Z = z})
+                corners.Add(New SlabReinforcement.SlabPoint With {.X = xP(i), .Y = yP(i), .Z = z})
             Next
             Return corners
         End Function
@@ -40,14 +40,14 @@ Partial Module MOD_Footings
         ''' The centre does not move under the footing's own rotation, so only the wall transform is
         ''' applied.
         ''' </summary>
-        Public Function ReturnTransformedCenterCoord(ByRef xWall As Double, ByRef yWall As Double, ByRef THETAdeg As Double, ByRef MyN1 As Integer) As Node3D
+        Public Function ReturnTransformedCenterCoord(ByRef xWall As Double, ByRef yWall As Double, ByRef THETAdeg As Double, ByRef MyN1 As Integer) As SlabReinforcement.SlabPoint
             Dim xP(0) As Double
             Dim yP(0) As Double
             xP(0) = x
             yP(0) = y
             If THETAdeg <> 0 Then TransformCoordinatesXref(xP, yP, xWall, yWall, THETAdeg, False)
             Min(MyN1, IsActive.GetUpperBound(0))
-            Return New Node3D With {.X = xP(0), .Y = yP(0), .Z = z}
+            Return New SlabReinforcement.SlabPoint With {.X = xP(0), .Y = yP(0), .Z = z}
         End Function
         ''' <summary>
         ''' Appends one stage at upper bound n and fills it from stage n - 1. This assumes the

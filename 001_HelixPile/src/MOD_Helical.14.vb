@@ -578,7 +578,7 @@ ByRef MyN As Integer, ByRef RES As HelicalPileResults)
         ''' Sets the sketch bounds around the pile. The margin w is 10 when UnitSystem is 1 or less,
         ''' and 3 otherwise. The same margin stands in for the plate diameter at the toe.
         ''' </summary>
-        Public Sub SetProjectInfoForPile(ByRef MyI As ProjectInformation, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub SetProjectInfoForPile(ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
             Dim w As Double
             w = 10
             If MOD_3D_Project.GeneralInfo().UnitSystem > 1 Then
@@ -672,7 +672,7 @@ hell:
             L1.Vy *= F
         End Sub
 
-        Public Sub PassBeamCheckOptions(ByRef BM_Check As Beam_Check, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Sub PassBeamCheckOptions(ByRef BM_Check As SteelBeamXml.BeamCheckData, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection)
             ' The 0.001 floor keeps the checked length positive when Lunbraced is 0, for example
             ' when no surface intersection was found and LuV is unused.
             BM_Check.Ltotal = Math.Max(Me.Lunbraced(MyN), 0.001)

@@ -177,7 +177,7 @@ Module MOD_HelicalPileResults
         Dim Nspt() As Double
         Dim N10() As Double
 
-        Dim MyXML() As MOD_XmlResults.MyXML_Result
+        Dim MyXML() As FormulaFormatting.FractionBuilder
 
         Dim Vpile() As Double 'Volume based on perimeter alpha * area of Cylinder/unit length
         Dim Omega() As Double
@@ -512,7 +512,7 @@ Module MOD_HelicalPileResults
         Public TorqueRequired As Double
 
 
-        Public MyXML() As MOD_XmlResults.MyXML_Result
+        Public MyXML() As FormulaFormatting.FractionBuilder
 
 
         Public LateralPY() As LateralPileStagePYresults
@@ -537,12 +537,12 @@ Module MOD_HelicalPileResults
         Public YallComp_PY As Double
         Public CalculationState As Integer
 
-        Public Px_Group As New MOD_PYred.PYred
-        Public Py_Group As New MOD_PYred.PYred
-        Public Pz_Group As New MOD_PYred.PYred
-        Public Pz_Bearing_Group As New MOD_PYred.PYred
+        Public Px_Group As New LoadAnalysis.LoadSeries
+        Public Py_Group As New LoadAnalysis.LoadSeries
+        Public Pz_Group As New LoadAnalysis.LoadSeries
+        Public Pz_Bearing_Group As New LoadAnalysis.LoadSeries
 
-        Public soilMeshResults As New List(Of MOD_PileCapResults.SoilmeshResults)
+        Public soilMeshResults As New List(Of DeformationPlotHelpers.PileGraphicsData)
         Public PYlateralSprings() As PYresponse
 
         Public Sub UpdateCorrelationControlPYlateral(ByRef LatR As LateralPileStagePYresults, ByRef CVP_PY As correlationControl.CorrelationValuePicker, ByRef MyN As Integer)
@@ -794,7 +794,7 @@ Module MOD_HelicalPileResults
 
             ReDim MyXML(iUB)
             For i = 0 To iUB
-                MyXML(i) = New MOD_XmlResults.MyXML_Result
+                MyXML(i) = New FormulaFormatting.FractionBuilder
             Next
             MyTipPlate = New MOD_Helical.HelicPlateResults
             MyTipPlate.RedimStages(iUB)
@@ -831,10 +831,10 @@ Module MOD_HelicalPileResults
 
             ' New group objects replace the old ones. Any reference held elsewhere still points to
             ' the old results.
-            Pz_Group = New MOD_PYred.PYred
-            Py_Group = New MOD_PYred.PYred
-            Px_Group = New MOD_PYred.PYred
-            Pz_Bearing_Group = New MOD_PYred.PYred
+            Pz_Group = New LoadAnalysis.LoadSeries
+            Py_Group = New LoadAnalysis.LoadSeries
+            Px_Group = New LoadAnalysis.LoadSeries
+            Pz_Bearing_Group = New LoadAnalysis.LoadSeries
         End Sub
 
 
@@ -1053,7 +1053,7 @@ Module MOD_HelicalPileResults
             End If
 
         End Sub
-        Public Sub GenerateStressPointTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef HP As MOD_Helical.Helical_Pile)
+        Public Sub GenerateStressPointTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef HP As MOD_Helical.Helical_Pile)
             S = Nothing
             Dim nT As Integer
             Dim iStart As Integer = 0
@@ -1191,7 +1191,7 @@ Module MOD_HelicalPileResults
 
             End If
         End Sub
-        Public Sub GenerateStressPointTableLateral(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation)
+        Public Sub GenerateStressPointTableLateral(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             S = Nothing
             Dim nT As Integer
             Dim iStart As Integer = 0
@@ -1303,7 +1303,7 @@ Module MOD_HelicalPileResults
         End Sub
 
 
-        Public Sub GenerateLateralAnalysisPointResultsTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef MyN As Integer)
+        Public Sub GenerateLateralAnalysisPointResultsTable(ByRef SP As StressPoint, ByRef S(,) As String, ByRef OptIncludeHeaders As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MyN As Integer)
             S = Nothing
             Dim nT As Integer
             Dim iStart As Integer = 0
@@ -1373,9 +1373,9 @@ Module MOD_HelicalPileResults
 
         End Sub
 
-        Public Sub DrawTorqueGraph(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, MyInfo As MODprojectInfo.ProjectInformation, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As MODgraphs.GraphSetting, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptShowCAP As Boolean, ByRef AddYtitle As Integer, ByRef AddXoffset As Integer, ByRef SP As MOD_PileClass.Pile)
+        Public Sub DrawTorqueGraph(ByRef MyN As Integer, ByRef g As System.Drawing.Graphics, MyInfo As ProjectInfoHelper.ProjectInfo2, ByRef SCLy As Double, ByRef Ymax As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyFontTitle As Font, ByRef MyFont As Font, ByRef MyWidth As Integer, ByRef MyGS As GraphDrawing2.GraphSettings, ByRef DS As MOD_DesignSection.DesignSection, ByRef OptShowCAP As Boolean, ByRef AddYtitle As Integer, ByRef AddXoffset As Integer, ByRef SP As MOD_PileClass.Pile)
 
-            Dim MyGrdPrms As MODgraphs.GraphSetting
+            Dim MyGrdPrms As GraphDrawing2.GraphSettings
             Dim Xmin As Double
             'Draw grid
             On Error GoTo L0

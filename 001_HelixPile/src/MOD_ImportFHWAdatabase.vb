@@ -37,7 +37,7 @@ Partial Module MOD_ImportFHWAdatabase
         ' The soil and boring loops below start at index 1. Entry 0 is never treated as an
         ' imported soil or boring.
         P3.Borings.Clear()
-        P3.CPTlogs = New List(Of CPTlog)
+        P3.CPTlogs = New List(Of CptAnalysis.CptSounding)
         P3.SPT_Records = New List(Of SPT_Record)
 
         ImportBoringDataFromFHWAEnhanced(projectData, P3)
@@ -98,7 +98,7 @@ Partial Module MOD_ImportFHWAdatabase
 
     End Sub
 
-    Private Sub SetProjectInfoFromFHWA(ByVal projectInfo As FHWAProjectInfo, ByRef MyI As ProjectInformation)
+    Private Sub SetProjectInfoFromFHWA(ByVal projectInfo As FHWAProjectInfo, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
 
         ' With this setting a failing assignment is skipped and the next one runs, so a partly
         ' filled ProjectInformation is possible.

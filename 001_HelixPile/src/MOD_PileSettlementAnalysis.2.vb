@@ -22,7 +22,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub CalculateSupportCapacitiesDepthAnalysis(ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As Helical_Pile,
                                                    ByRef tempSoils As List(Of Soil),
-                                                   ByRef MyXL() As MyXML_Result,
+                                                   ByRef MyXL() As FormulaFormatting.FractionBuilder,
                                                    ByRef RES As HelicalPileResults, ByRef MyB As BoringHelpers.Boring, ByRef nStages As Integer,
                                                    ByRef HA As List(Of Helical_Analysis_Settings),
                                                    ByRef MyAxLoads As LoadGroup,
@@ -55,7 +55,7 @@ Partial Module MOD_PileSettlementAnalysis
         Public Sub CalculateCapacitiesBase(ByRef P3 As Project3D_Deep, ByRef DS As MOD_DesignSection.DesignSection,
                                        ByRef HP() As Helical_Anchor, ByRef MyB As BoringHelpers.Boring,
                                        ByRef MySoils As List(Of Soil),
-                                       ByRef MyXL() As MyXML_Result,
+                                       ByRef MyXL() As FormulaFormatting.FractionBuilder,
                                        ByRef SP As Helical_Pile,
                                        ByRef RES As HelicalPileResults, ByRef nST As Integer,
                                        ByRef HA As List(Of Helical_Analysis_Settings), ByVal OptionLimitSVEtoTopOfPile As Boolean, ByVal OptIncludeExternalRC As Boolean,
@@ -73,7 +73,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' Gives one calculation log per stage, indexed 0 to N.
             ReDim MyXL(N)
             For I = 0 To N
-                MyXL(I) = New MyXML_Result
+                MyXL(I) = New FormulaFormatting.FractionBuilder
             Next
             ' Stays -1 for non-helical piles. Plate positions must be generated before the results
             ' are resized, so the plate upper bound is known.
@@ -155,7 +155,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
             CalculateCorrosionThickness(0, HP(SP.Index), HA, SP, RES)
-            Dim MyXL As New MyXML_Result
+            Dim MyXL As New FormulaFormatting.FractionBuilder
             CalculateCapacities_Helical(P3, DS, SP, HA, 0, HP, MyB, MySoils, MyXL, RES, OptionLimitSVEtoTopOfPile, True)
 
         End Sub
@@ -165,7 +165,7 @@ Partial Module MOD_PileSettlementAnalysis
                                                ByRef SP As Helical_Pile, ByRef HA As Helical_Analysis_Settings,
                                                ByRef MyN As Integer, ByRef HP() As Helical_Anchor,
                                                ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
-                                               ByRef MyXL As MyXML_Result,
+                                               ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                ByRef RES As HelicalPileResults, ByVal OptionLimitSVEtoTopOfPile As Boolean,
                                               Optional ByVal IsExaminingTorque As Boolean = False,
                                               Optional ByRef PRED_Axial As Double = 1, Optional ByRef PRED_SIDE As Double = 1)
@@ -173,7 +173,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim TB As MOD_Tiebacks.Tieback
             Dim JN As Integer = DS.Return_UserCodeIndex
-            Dim tSoilCase As New General_SoilCode
+            Dim tSoilCase As New SoilCodeDefaults.SoilCodeSet
             tSoilCase.ResetCases(0)
             ' The geotechnical factors start at 1 and are replaced by the stage values below.
             Dim BFS As Double = 1.0, SFS As Double = 1.0, PHI_NON_REDUNANT As Double = 1.0

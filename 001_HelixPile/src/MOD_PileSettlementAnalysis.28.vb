@@ -190,7 +190,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
         End Sub
         Public Shared Function Kaxial_Shaft(ByRef MyN As Integer, ByRef H As Helical_Anchor, ByRef L As Double, ByRef HA As Helical_Analysis_Settings,
-                                         ByRef MyI As ProjectInformation, ByRef OptIncludeCorrosion As Boolean,
+                                         ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptIncludeCorrosion As Boolean,
                                          ByRef OptIncludeAeff As Boolean,
                                          ByRef Lpos As Double, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults) As Double
 
@@ -231,7 +231,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Ac = H.RC.A
                 Asteel = H.RC.ReturnTotalLongBarArea()
                 Ac -= Asteel
-                Dim myE As Double = Ac * (ModMain.Concrete(H.RC.ConcMatIndex).E) + Asteel & ModMain.RebarSteel(H.RC.RebarMatIndex).E
+                Dim myE As Double = Ac * (Concrete(H.RC.ConcMatIndex).E) + Asteel & RebarSteel(H.RC.RebarMatIndex).E
                 IA = 1 / H.E
                 Kx += Ac
                 If OptIncludeAeff Then
@@ -311,11 +311,11 @@ Partial Module MOD_PileSettlementAnalysis
         End Function
 
         Public Function Kaxial_ShaftNH(ByRef MyN As Integer, ByRef L As Double, ByVal sectionId As Integer, ByRef HA As Helical_Analysis_Settings,
-                             ByRef MyI As ProjectInformation, ByRef OptIncludeCorrosion As Boolean, ByRef OptIncludeAeff As Boolean, ByRef Lpos As Double) As Double
-            Dim Kx As Double = ModMain.NonHelicalSections(sectionId).getA(False)
+                             ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptIncludeCorrosion As Boolean, ByRef OptIncludeAeff As Boolean, ByRef Lpos As Double) As Double
+            Dim Kx As Double = NonHelicalSections(sectionId).getA(False)
             ''E in [psi]'
             If L <= 0 Then Kx = 0 : Return Kx
-            Kx = Kx * ModMain.NonHelicalSections(sectionId).getE * MyI.ConvFY
+            Kx = Kx * NonHelicalSections(sectionId).getE * MyI.ConvFY
             '/ in [ft]'
             Kx = Kx / (L * MyI.ConvLD)
             Return Kx
@@ -333,7 +333,7 @@ Partial Module MOD_PileSettlementAnalysis
             'return the displacement'
             Return Dx
         End Function
-        Private Sub SettlementPYtrim(ByRef PY As PYresponse, ByRef MyI As ProjectInformation, ByRef valmax As Double)
+        Private Sub SettlementPYtrim(ByRef PY As PYresponse, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef valmax As Double)
             Dim PVal As Double, yVal As Integer
             ' When the curve reaches valmax, it is cut after the bracketing index and ends at
             ' (valmax, PVal). If the bracket is already the last point, nothing changes.
@@ -348,7 +348,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
 
-        Private Sub PerformAcceptanceTests(ByRef MyN As Integer, ByRef Pult As Double, ByRef H As Helical_Anchor, ByRef MyI As ProjectInformation,
+        Private Sub PerformAcceptanceTests(ByRef MyN As Integer, ByRef Pult As Double, ByRef H As Helical_Anchor, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                            ByRef PA() As PileSettlementAcceptance, ByRef HS As Helical_Analysis_Settings, ByRef DS As MOD_DesignSection.DesignSection, ByRef HRES As HelicalPileResults, ByRef HP As Helical_Pile)
             Dim i As Integer
             Dim nT As Integer
@@ -381,7 +381,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
 
         End Sub
-        Private Sub PerformAcceptanceTestsNH(ByRef MyN As Integer, ByRef Pult As Double, ByRef MyI As ProjectInformation,
+        Private Sub PerformAcceptanceTestsNH(ByRef MyN As Integer, ByRef Pult As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                            ByRef PA() As PileSettlementAcceptance, ByRef HS As Helical_Analysis_Settings, ByRef DS As MOD_DesignSection.DesignSection, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults, Optional PerformTension As Boolean = False)
             Dim i As Integer
             Dim nT As Integer
@@ -448,7 +448,7 @@ Partial Module MOD_PileSettlementAnalysis
             If Not PC.DefineFromSlope Then
                 ' The criterion line from its start point is extended to meet the pile curve. With
                 ' no intersection the result is False and yVAL and Pval are left untouched.
-                If (ModMain.Find_Line_SurfaceIntersection(PYcriteria.y(0), PYcriteria.P(0), myM, yC, PcInt, PYpile.y, PYpile.P, True)) Then
+                If (Find_Line_SurfaceIntersection(PYcriteria.y(0), PYcriteria.P(0), myM, yC, PcInt, PYpile.y, PYpile.P, True)) Then
                     hasValue = True
                     Pval = PcInt
                     yVAL = yC
@@ -560,7 +560,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
             Return MyRetVal
         End Function
-        Public Sub PerformSettlementAnalysisStoneColumn(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As General_SoilCode, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
+        Public Sub PerformSettlementAnalysisStoneColumn(ByRef MyN As Integer, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of Soil),
                                              optPerformTension As Boolean, ByRef HRES As HelicalPileResults, ByRef HA As Helical_Analysis_Settings, ByRef HP As Helical_Pile)
             'perform a settlement analysis for a pile (DS 1) that belongs to a section in the DS.  in this case FXl and other previous calculations contain the resistance values leading to the calculation of  Pult
 
@@ -597,7 +597,7 @@ Partial Module MOD_PileSettlementAnalysis
                 SetDesignLoads_PYresponseList(MyN, PileSettlementCriteria, HRES)
             End If
         End Sub
-        Public Shared Function PileWeight_NH(ByRef MyN As Integer, ByRef LoadType As Integer, ByRef MyI As ProjectInformation, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults) As Double
+        Public Shared Function PileWeight_NH(ByRef MyN As Integer, ByRef LoadType As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef HP As Helical_Pile, ByRef HRES As HelicalPileResults) As Double
             Dim Lx As New List(Of Double)
             Dim nL As Integer = HP.Li.Count
             Dim i As Integer
@@ -605,14 +605,14 @@ Partial Module MOD_PileSettlementAnalysis
             ' There is one weight per pile segment, in the order of HP.Li.
             For i = 1 To nL
                 'not a true base area for the pile.
-                Dim C As ConcreteSection = ModMain.NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).getConcreteSection
+                Dim C As ConcreteSection = NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).getConcreteSection
                 ' Negative material indices are clamped to 0 so the material lookups stay in
                 ' range.
                 C.ConcMatIndex = Math.Max(C.ConcMatIndex, 0)
                 C.RebarMatIndex = Math.Max(C.RebarMatIndex, 0)
                 Lx.Add(C.GetWeight(MyI, ModMain.Concrete, ModMain.Timber, ModMain.Steel))
             Next
-            Return CalculatePileWeightOnStressPoints(HRES.StressPoints(MyN), Lx, LoadType, MyI, Nothing, ModMain.Concrete, ModMain.Steel, ModMain.Timber, HP)
+            Return CalculatePileWeightOnStressPoints(HRES.StressPoints(MyN), Lx, LoadType, MyI, Nothing, Concrete, Steel, Timber, HP)
         End Function
     End Class
 End Module

@@ -6,13 +6,13 @@ Partial Module MOD_PileSettlementAnalysis
 
     Partial Public Class PileAnalysisCalculator
 
-        Public Sub CalculatePXPYlateralInteractionFactors(ByRef F As MOD_Footings.Footing, ByRef PRED_XX() As MOD_PYred.PYred, ByRef PRED_YY() As MOD_PYred.PYred, ByRef PRED() As MOD_PYred.PYred, _
+        Public Sub CalculatePXPYlateralInteractionFactors(ByRef F As MOD_Footings.Footing, ByRef PRED_XX() As LoadAnalysis.LoadSeries, ByRef PRED_YY() As LoadAnalysis.LoadSeries, ByRef PRED() As LoadAnalysis.LoadSeries, _
                                                               ByRef nStages As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef DS As MOD_DesignSection.DesignSection)
             ' PRED is filled for every pile whatever the mode, since mode 0 needs it. The caller
             ' sizes PRED, PRED_XX and PRED_YY to the pile count, because they are not resized
             ' here.
             For i = 0 To F.Piles.Count - 1
-                PRED(i) = New MOD_PYred.PYred
+                PRED(i) = New LoadAnalysis.LoadSeries
                 PRED(i).Pred = GenerateLateralInteractionListForPilesAllStages(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo)
 
             Next
@@ -22,15 +22,15 @@ Partial Module MOD_PileSettlementAnalysis
             Select Case F.LateralGroupMode
                 Case -1
                     For i = 0 To F.Piles.Count - 1
-                        PRED_XX(i) = New MOD_PYred.PYred
-                        PRED_YY(i) = New MOD_PYred.PYred
+                        PRED_XX(i) = New LoadAnalysis.LoadSeries
+                        PRED_YY(i) = New LoadAnalysis.LoadSeries
                         PRED_XX(i).Pred = ReturnListOfValues(nStages, 1.0)
                         PRED_YY(i).Pred = ReturnListOfValues(nStages, 1.0)
                     Next
                 Case 0
                     For i = 0 To F.Piles.Count - 1
-                        PRED_XX(i) = New MOD_PYred.PYred
-                        PRED_YY(i) = New MOD_PYred.PYred
+                        PRED_XX(i) = New LoadAnalysis.LoadSeries
+                        PRED_YY(i) = New LoadAnalysis.LoadSeries
                         PRED_XX(i).Pred = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo, 0)
                         PRED_YY(i).Pred = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo, Math.PI / 2)
                     Next
@@ -40,30 +40,30 @@ Partial Module MOD_PileSettlementAnalysis
                     AdjustPileCapXXYYinteractionForTrueAngle(F, PRED, PRED_XX, PRED_YY)
                 Case 2
                     For i = 0 To F.Piles.Count - 1
-                        PRED_XX(i) = New MOD_PYred.PYred
-                        PRED_YY(i) = New MOD_PYred.PYred
+                        PRED_XX(i) = New LoadAnalysis.LoadSeries
+                        PRED_YY(i) = New LoadAnalysis.LoadSeries
                         PRED_XX(i).Pred = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo, 0)
                         PRED_YY(i).Pred = GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(F, nStages, i, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, DS.ProjectInfo, Math.PI / 2)
                     Next
 
                 Case 1
                     For i = 0 To F.Piles.Count - 1
-                        PRED_XX(i) = New MOD_PYred.PYred
-                        PRED_YY(i) = New MOD_PYred.PYred
+                        PRED_XX(i) = New LoadAnalysis.LoadSeries
+                        PRED_YY(i) = New LoadAnalysis.LoadSeries
                         PRED_XX(i).Pred = ReturnListOfValues(nStages, F.Piles(i).UserPY.PX)
                         PRED_YY(i).Pred = ReturnListOfValues(nStages, F.Piles(i).UserPY.PY)
                     Next
                 Case Else
             End Select
         End Sub
-        Public Sub CalculatePZaxialInteractiorFactors(ByRef F As MOD_Footings.Footing, ByRef PredAxl() As MOD_PYred.PYred, ByRef PredAxlBearing() As MOD_PYred.PYred, ByRef nStages As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of MODsoils.Soil))
+        Public Sub CalculatePZaxialInteractiorFactors(ByRef F As MOD_Footings.Footing, ByRef PredAxl() As LoadAnalysis.LoadSeries, ByRef PredAxlBearing() As LoadAnalysis.LoadSeries, ByRef nStages As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Soils As List(Of MODsoils.Soil))
             ' The ByRef arrays are replaced, so any arrays the caller passed in are discarded.
             ReDim PredAxl(F.Piles.Count - 1)
             ReDim PredAxlBearing(F.Piles.Count - 1)
             For i = 0 To F.Piles.Count - 1
-                PredAxl(i) = New MOD_PYred.PYred
+                PredAxl(i) = New LoadAnalysis.LoadSeries
                 PredAxl(i).Pred = GenerateAxialInteractionListForFootingPilesAllStages(F, nStages, DS.ProjectInfo, i, DS, Soils)
-                PredAxlBearing(i) = New MOD_PYred.PYred
+                PredAxlBearing(i) = New LoadAnalysis.LoadSeries
                 PredAxlBearing(i).Pred = GenerateBearingInteractionListForFootingPilesAllStages(F, nStages, DS.ProjectInfo, i, DS, Soils)
                 ' Only mode 2 marks the factors as Y reductions. Other modes leave the flag as
                 ' created.
@@ -144,7 +144,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Next
             End Select
         End Sub
-        Public Sub PassPointLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef P As PileGroupFEM, ByRef FS_LL As Double)
+        Public Sub PassPointLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST As Integer, ByRef P As PileSlabAnalysis.SlabPileModel, ByRef FS_LL As Double)
             Select Case F.LoadingMode
                 Case 0
                     Dim FX = F.Vx(iST) * FS_LL
@@ -279,7 +279,7 @@ Partial Module MOD_PileSettlementAnalysis
             Return MyList
         End Function
 
-        Public Function GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef AngleRAD As Double) As List(Of Double)
+        Public Function GenerateLateralInteractionListForPilesAllStagesSpecifiedAngle(ByRef F As MOD_Footings.Footing, ByRef nStages As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef AngleRAD As Double) As List(Of Double)
             Dim MyList As New List(Of Double)
             ' The bound is inclusive, so the list has nStages + 1 entries, matching
             ' ReturnListOfValues.
@@ -289,7 +289,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
             Return MyList
         End Function
-        Public Function GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As MODprojectInfo.ProjectInformation, ByRef AngleRAD As Double) As Double
+        Public Function GenerateLateralInteractionFactorForPilesAtStageSpecifiedAngle(ByRef F As MOD_Footings.Footing, ByRef MyN1 As Integer, ByRef iPile As Integer, ByRef RATIO_D As Double, ByRef RED_SIDE As Double, ByRef RED_FRONT As Double, ByRef RED_BACK As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef AngleRAD As Double) As Double
             Dim N1 = MyN1
             ' Stages past the end of IsActive reuse the last entry. An inactive stage gets 1.0,
             ' meaning no reduction.
@@ -300,7 +300,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The stage only decides whether the pile is active. Every active stage gets the same
             ' factor.
-            Dim PyRed = (New MOD_FootingCalculator.FootingCalculator).CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, AngleRAD, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI)
+            Dim PyRed = (New FootingPileAnalysis.PileGroupLoadCalculator).CalculateInteractionEffectBetweenPileAndPileList(F.Piles(iPile).MyPile.MyPile, F.Piles, iPile, AngleRAD, RATIO_D, RED_SIDE, RED_FRONT, RED_BACK, MyI)
 
             Return PyRed
         End Function
@@ -309,7 +309,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' that stage's resultant horizontal load. Example: Pred 0.8 with the load at 30 degrees
         ''' gives XX = 0.8 × cos30 = 0.69 and YY = 0.8 × sin30 = 0.40.
         ''' </summary>
-        Public Sub AdjustPileCapXXYYinteractionForTrueAngle(ByRef F As MOD_Footings.Footing, ByRef PRred() As MOD_PYred.PYred, ByRef PRred_XX() As MOD_PYred.PYred, ByRef PRred_YY() As MOD_PYred.PYred)
+        Public Sub AdjustPileCapXXYYinteractionForTrueAngle(ByRef F As MOD_Footings.Footing, ByRef PRred() As LoadAnalysis.LoadSeries, ByRef PRred_XX() As LoadAnalysis.LoadSeries, ByRef PRred_YY() As LoadAnalysis.LoadSeries)
             Dim N = F.IsActive.GetUpperBound(0)
             Dim Theta(N), Vtot(N) As Double
 
@@ -362,7 +362,7 @@ Partial Module MOD_PileSettlementAnalysis
             Next
 
             For i = 0 To F.Piles.Count - 1
-                Dim MyLoads As New MOD_LoadGroup.LoadGroup
+                Dim MyLoads As New Loads.LoadGroup
 
 
                 Dim helicalAnalSettinglist = PAC.SetPileGroupHelicalAssumptionsListForFTpile(F.Piles(i), F, DS, UseProfiles)

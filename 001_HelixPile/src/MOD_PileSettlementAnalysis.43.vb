@@ -7,7 +7,7 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
         Public Sub SetFreeLengthForInternalPilesAuto(ByRef MyN As Integer, ByRef FT As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection,
-                                                     ByRef MySoils As List(Of Soil), ByRef PaxlSide() As PYred, ByRef P3 As Project3D_Deep)
+                                                     ByRef MySoils As List(Of Soil), ByRef PaxlSide() As LoadAnalysis.LoadSeries, ByRef P3 As Project3D_Deep)
 
             ' This list holds the PointIsWithinOffset result for each pile, in the same order as
             ' FT.Piles. True selects the branch that computes the free length.
@@ -15,7 +15,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim pileOffset As New List(Of Double)
             Dim pileXsect As Helical_Pile
 
-            Dim myCode As New General_SoilCode
+            Dim myCode As New SoilCodeDefaults.SoilCodeSet
             Reset_SoilCode(myCode)
             Dim k As Integer
 
@@ -91,7 +91,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' gives 5 points and 4 springs. Segments of zero length leave 0 in their slot.
         ''' </summary>
         Public Function SetStructuralKsprings(ByRef HRES As HelicalPileResults, ByRef MyN As Integer,
-                                              ByRef HP As Helical_Pile, ByRef MyI As ProjectInformation) As Double()
+                                              ByRef HP As Helical_Pile, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double()
 
             Const vectCap As Integer = 1
             Dim counter As Integer = -1
@@ -137,7 +137,7 @@ Partial Module MOD_PileSettlementAnalysis
             ReDim F.FlowDirectionCalcRAD(DS.GetNumberOfStages)
             For i As Integer = 0 To DS.GetNumberOfStages
 
-                Dim waveResults As New WaveResult
+                Dim waveResults As New DeformationPlotHelpers.PileRecord
                 If F.IsActive(i) Then
                     Dim WaveAxialAngleRAD As Double = 0
                     'determine flow direction RAD
@@ -146,7 +146,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If DS.Stages(i).WaveSettings.DesignMethod > 0 Then
 
                         Dim ZeroWaveDepthsInWater As Boolean = False
-                        Dim MyCode As New General_SoilCode
+                        Dim MyCode As New SoilCodeDefaults.SoilCodeSet
                         DS.Return_TempUserCode(i, MyCode)
                         Dim GlobalUnitWeightFactor As Double = 1.0
                         Dim WaveActivelyBypassWallsReduction As Boolean = False
@@ -203,7 +203,7 @@ Partial Module MOD_PileSettlementAnalysis
             F.CapMeshResults.Clear()
             Dim P As FEpilegroup3D = DS.systematicFEMmodel.pilegroups(Indx)
             For i As Integer = 0 To DS.GetNumberOfStages
-                Dim c As New PileCapMeshResults
+                Dim c As New DeformationPlotHelpers.DeformationPlot
                 c.m11max = P.slab.PileCapResults.m11max
                 c.m11min = P.slab.PileCapResults.m11min
                 c.m22max = P.slab.PileCapResults.m22max
@@ -301,7 +301,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
         Public Sub SetStressPointDesignShearTRM_DIP(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef DS As MOD_DesignSection.DesignSection, ByRef HA As Helical_Analysis_Settings,
-                                                    ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As MyXML_Result,
+                                                    ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                     ByRef HP As Helical_Pile, ByRef SPT As DCP_Record)
 
             Dim surfaceElev As Double = ModMain.Y_Surface(MyN, HP.X, DS.Stages(MyN))
@@ -354,7 +354,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Any GeneralType other than 0, 1 or 2 leaves the result at 0. For type 2, -1 is passed as
         ''' IsRAD, which is nonzero, so FR is converted as radians.
         ''' </summary>
-        Shared Function Nq_IS_2911_2010_FULL(ByRef SP As Helical_Pile, ByRef FR As Double, ByRef IsRAD As Boolean, ByRef MyXL As MyXML_Result) As Double
+        Shared Function Nq_IS_2911_2010_FULL(ByRef SP As Helical_Pile, ByRef FR As Double, ByRef IsRAD As Boolean, ByRef MyXL As FormulaFormatting.FractionBuilder) As Double
 
 
             Select Case SP.GeneralType
@@ -370,7 +370,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' <summary>
         ''' Only MyPileType 2 uses the driven curve. Every other value uses the bored curve.
         ''' </summary>
-        Shared Function Nq_IS_2911_201(ByRef FR As Double, ByRef IsRAD As Double, ByRef MyPileType As Integer, ByRef MyXL As MyXML_Result) As Double
+        Shared Function Nq_IS_2911_201(ByRef FR As Double, ByRef IsRAD As Double, ByRef MyPileType As Integer, ByRef MyXL As FormulaFormatting.FractionBuilder) As Double
 
 
             Dim FRdeg As Double = FR
@@ -396,7 +396,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Cohesion is converted to unit system 2 before comparing with 40. Up to 40, alpha is 1.
         ''' At 40 it is 0.662, and at 100 it is 0.25 + 0.75 * 0.223 = 0.417.
         ''' </summary>
-        Shared Function IS2911_GetAdhesionFactorCurve(c As Double, ByRef MyI As ProjectInformation) As Double
+        Shared Function IS2911_GetAdhesionFactorCurve(c As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
 
 
             Dim CUConsistUnits As Double = c   'respect to Newton- meter - degree C

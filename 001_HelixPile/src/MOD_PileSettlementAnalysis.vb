@@ -40,8 +40,8 @@ Partial Module MOD_PileSettlementAnalysis
                            ByRef SP As MOD_Helical.Helical_Pile,
                            ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
                            ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
-                           ByRef MyB As MOD_BoringClass.Boring,
-                           ByRef MyAxLoads As MOD_LoadGroup.LoadGroup,
+                           ByRef MyB As BoringHelpers.Boring,
+                           ByRef MyAxLoads As Loads.LoadGroup,
                            ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
                            ByVal OptionLimitSVEtoTopOfPile As Boolean,
                            Optional ByVal Preduction As List(Of Double) = Nothing,
@@ -117,7 +117,7 @@ Partial Module MOD_PileSettlementAnalysis
             For MyN = 0 To RES.IsActive.GetUpperBound(0)
                 ' A new code is built for each stage. It is reset and then filled with that
                 ' stage's temporary user code, whose first entry supplies the resistance factor.
-                Dim MYCODE As MOD_SoilCodes.General_SoilCode = New MOD_SoilCodes.General_SoilCode
+                Dim MYCODE As SoilCodeDefaults.SoilCodeSet = New SoilCodeDefaults.SoilCodeSet
                 Call MOD_SoilCodes.Reset_SoilCode(MYCODE)
                 Call DS.Return_TempUserCode(MyN, DS.Return_UserCodeIndex, MYCODE)
                 ' Both directions are resized before the active check, so inactive or skipped
@@ -230,7 +230,7 @@ Partial Module MOD_PileSettlementAnalysis
             For i = 0 To nStages
                 RES.IsActive(i) = SP.IsActive(i)
                 If DS.ModelType = 1 Then
-                    RES.soilMeshResults.Add(New MOD_PileCapResults.SoilmeshResults)
+                    RES.soilMeshResults.Add(New DeformationPlotHelpers.PileGraphicsData)
                 End If
             Next
         End Sub
@@ -252,7 +252,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub FEMprerequisitesSingle(ByRef P3 As MOD_3D_Project.Project3D_Deep, ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
-                                 ByRef MyB As MOD_BoringClass.Boring, ByRef MyAxLoads As MOD_LoadGroup.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
+                                 ByRef MyB As BoringHelpers.Boring, ByRef MyAxLoads As Loads.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
                                  ByVal OptionLimitSVEtoTopOfPile As Boolean, Optional ByVal Preduction As List(Of Double) = Nothing,
                                  Optional ByVal Predxx As List(Of Double) = Nothing, Optional ByVal Predyy As List(Of Double) = Nothing, Optional ByVal PRED_AXIAL As List(Of Double) = Nothing, Optional ByVal PRED_SIDE As List(Of Double) = Nothing)
             Dim tempSoils As New List(Of MODsoils.Soil)
@@ -281,7 +281,7 @@ Partial Module MOD_PileSettlementAnalysis
             For i = 0 To nStages
                 RES.IsActive(i) = SP.IsActive(i)
                 If DS.ModelType = 1 Then
-                    RES.soilMeshResults.Add(New MOD_PileCapResults.SoilmeshResults)
+                    RES.soilMeshResults.Add(New DeformationPlotHelpers.PileGraphicsData)
                 End If
             Next
 
@@ -326,7 +326,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim MyN As Integer
             For MyN = 0 To RES.IsActive.GetUpperBound(0)
-                Dim MYCODE As MOD_SoilCodes.General_SoilCode = New MOD_SoilCodes.General_SoilCode
+                Dim MYCODE As SoilCodeDefaults.SoilCodeSet = New SoilCodeDefaults.SoilCodeSet
                 Call MOD_SoilCodes.Reset_SoilCode(MYCODE)
                 Call DS.Return_TempUserCode(MyN, DS.Return_UserCodeIndex, MYCODE)
                 RES.Redim_LateralStageResults(RES.LateralPY(MyN), HA(MyN))
@@ -358,7 +358,7 @@ Partial Module MOD_PileSettlementAnalysis
         ''' </summary>
         Public Sub FEMpostanalysisDesignSingle(ByRef MySoils As List(Of MODsoils.Soil), ByRef DS As MOD_DesignSection.DesignSection, ByRef DSindex As Integer, ByRef SP As MOD_Helical.Helical_Pile,
                                  ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings), ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
-                                 ByRef MyB As MOD_BoringClass.Boring, ByRef MyAxLoads As MOD_LoadGroup.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
+                                 ByRef MyB As BoringHelpers.Boring, ByRef MyAxLoads As Loads.LoadGroup, ByRef MyTrapLoads As MOD_DesignSection.TrapLoadGroup,
                                  ByVal OptionLimitSVEtoTopOfPile As Boolean, Optional ByVal Preduction As List(Of Double) = Nothing,
                                  Optional ByVal Predxx As List(Of Double) = Nothing, Optional ByVal Predyy As List(Of Double) = Nothing, Optional ByVal PRED_AXIAL As List(Of Double) = Nothing, Optional ByVal PRED_SIDE As List(Of Double) = Nothing)
 
@@ -407,8 +407,8 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
         Public Sub CalculateSupportCapacities(ByRef DS As MOD_DesignSection.DesignSection, ByRef SP As MOD_Helical.Helical_Pile, ByRef tempSoils As List(Of MODsoils.Soil),
-                                              ByRef MyXL() As MOD_XmlResults.MyXML_Result, ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
-                                              ByRef MyB As MOD_BoringClass.Boring, ByRef nStages As Integer, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
+                                              ByRef MyXL() As FormulaFormatting.FractionBuilder, ByRef RES As MOD_HelicalPileResults.HelicalPileResults,
+                                              ByRef MyB As BoringHelpers.Boring, ByRef nStages As Integer, ByRef HA As List(Of MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings),
                                               ByRef OptionLimitSVEtopOfPile As Boolean, PRED_AXIAL As List(Of Double), PRED_SIDE As List(Of Double), ByRef P3 As MOD_3D_Project.Project3D_Deep,
                                               ByVal OptIncludeExternalRC As Boolean)
             'reset fdepth values

@@ -8,7 +8,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
         Public Sub SetAxialStructuralCapacity_NH(ByRef DS As MOD_DesignSection.DesignSection, ByRef MyN As Integer,
-                                                 ByRef MyXL As MOD_XmlResults.MyXML_Result, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
+                                                 ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
                                                  ByRef SP As MOD_Helical.Helical_Pile, ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
 
             Dim myT As Integer = 1
@@ -69,7 +69,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Sub SetAxialStructuralCapacity_Helical(ByRef DS As MOD_DesignSection.DesignSection,
                                                       ByRef SP As MOD_Helical.Helical_Pile, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings,
-                                                      ByRef MyN As Integer, ByRef HP() As MOD_Helical.Helical_Anchor, ByRef MyXL As MOD_XmlResults.MyXML_Result,
+                                                      ByRef MyN As Integer, ByRef HP() As MOD_Helical.Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                       ByRef RES As MOD_HelicalPileResults.HelicalPileResults)
 
             '******************************************************************************************************************************************
@@ -126,9 +126,9 @@ Partial Module MOD_PileSettlementAnalysis
                         ' This flag suppresses only waves. Flood loads below are still calculated
                         ' for the same pile.
                         If DS.Stages(MyN).HelicalSettings.LateralAssume.IgnoreWaveLoads = False Then 'If this pile is not flagged as not loaded by waves...
-                            Dim myWres As New WaveResult()
+                            Dim myWres As New DeformationPlotHelpers.PileRecord()
                             Dim isCheckingThrust As Boolean = False
-                            Dim myUS As New General_SoilCode
+                            Dim myUS As New SoilCodeDefaults.SoilCodeSet
                             DS.Return_TempUserCode(MyN, myUS)
                             Dim MyCloadQ As Double = 1.0#
                             Dim FlowActive As Boolean = False
@@ -147,7 +147,7 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
                     'Calculate and pass FLOOD 
                     If DS.Stages(MyN).FloodSettings.CalculationMode > 0 Then
-                        Dim myUS As New General_SoilCode
+                        Dim myUS As New SoilCodeDefaults.SoilCodeSet
                         DS.Return_TempUserCode(MyN, myUS)
                         Dim MyCloadQ As Double = 1.0#
                         Dim FlowActive As Boolean = False
@@ -182,7 +182,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             If F.UseSideWalls Then
-                Dim TempUserCode As New General_SoilCode
+                Dim TempUserCode As New SoilCodeDefaults.SoilCodeSet
                 DS.Return_TempUserCode(MyN, TempUserCode)
                 Dim myCLQload As Double = 1.0#
                 Dim isFLOWcheckingThrust As Boolean = False
@@ -198,7 +198,7 @@ Partial Module MOD_PileSettlementAnalysis
             'Check for flow
             If DS.Stages(MyN).FloodSettings.CalculationMode > 0 Then
 
-                Dim TempUserCode As New General_SoilCode
+                Dim TempUserCode As New SoilCodeDefaults.SoilCodeSet
                 DS.Return_TempUserCode(MyN, TempUserCode)
                 Dim myCLQload As Double = 1.0#
                 Dim isFLOWcheckingThrust As Boolean = False
@@ -219,7 +219,7 @@ Partial Module MOD_PileSettlementAnalysis
 
         End Sub
         Public Function PileIsInFlowZoneOfAnotherPile(ByRef SP As MOD_Helical.Helical_Pile, ByRef iSP As Integer, ByRef L As List(Of MOD_Footings.FootingPile), ByRef AngFlowRad As Double,
-                                                      ByRef MyI As MODprojectInfo.ProjectInformation, Optional ByRef angShapeDEG As Double = 30.0#) As Boolean
+                                                      ByRef MyI As ProjectInfoHelper.ProjectInfo2, Optional ByRef angShapeDEG As Double = 30.0#) As Boolean
 
             'The angle is defined positive starting from -Y positive direction, clockwise
             'Therefore, also in CAD coordinate plane the same normal angle is applied, 
@@ -270,7 +270,7 @@ Partial Module MOD_PileSettlementAnalysis
             Return False
         End Function
 
-        Public Sub PassWaveResultsToHelicalPileResults(ByRef MyN As Integer, ByRef WRES As MOD_HelicalPileResults.HelicalPileResults, ByRef WAVERES As WaveResult, ByRef LoadDirectionRadX As Double)
+        Public Sub PassWaveResultsToHelicalPileResults(ByRef MyN As Integer, ByRef WRES As MOD_HelicalPileResults.HelicalPileResults, ByRef WAVERES As DeformationPlotHelpers.PileRecord, ByRef LoadDirectionRadX As Double)
 
             ' This adds to uWaveX and uWaveY without clearing them first. Calling it twice for the
             ' same stage doubles the wave load.
@@ -297,7 +297,7 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
         Public Sub PassWaveResultsToHelicalPileResultsStopAtVerticalStressGreaterThanZero(ByRef MyN As Integer, ByRef WRES As MOD_HelicalPileResults.HelicalPileResults,
-                                                                                          ByRef WAVERES As WaveResult, ByRef LoadDirectionRadX As Double,
+                                                                                          ByRef WAVERES As DeformationPlotHelpers.PileRecord, ByRef LoadDirectionRadX As Double,
                                                                                           UseMaxElevation As Boolean, ByRef MaxEL As Double)
 
             Dim iUp As Integer = WRES.StressPoints(MyN).uWaveX.GetUpperBound(0)
@@ -376,7 +376,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' The loop starts at 1 because each trapezoid spans node ii-1 to node ii. A segment is
             ' emitted only when node ii carries a wave or flow value.
             For ii As Integer = 1 To STRP.uWaveX.GetUpperBound(0)
-                Dim myTLoad As New MOD_LoadGroup.BasicLoadTrap
+                Dim myTLoad As New Loads.StagedLoad
                 myTLoad.Type = MOD_ReviewTrials.LoadTypes.Wave
                 ' The stages are reset before stage MyN is set. With IsSameAllStages False, only
                 ' MyN carries these intensities.

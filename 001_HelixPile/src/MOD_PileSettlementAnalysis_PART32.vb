@@ -29,12 +29,12 @@ Partial Module MOD_PileSettlementAnalysis
     Partial Public Class PileAnalysisCalculator
 
 
-        Public Sub CalculateStructuralCapacityWithCodesStressPoint(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, ByRef H() As Helical_Anchor, ByRef MyXL As MyXML_Result,
+        Public Sub CalculateStructuralCapacityWithCodesStressPoint(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, ByRef H() As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder,
                                                        ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef iSTRP As Integer, ByRef MyAxLoads As LoadGroup,
                                                        ByRef RES As HelicalPileResults)
             Dim MYL As BeamLoad
-            Dim MYBC As Beam_Check
-            Dim MySteelSECT As SteelBeam
+            Dim MYBC As SteelBeamXml.BeamCheckData
+            Dim MySteelSECT As SteelBeamXml.SteelBeamSection
             Dim LFactor As Double
 
 
@@ -110,8 +110,8 @@ Partial Module MOD_PileSettlementAnalysis
             End If
 
             If IsAlreadyDone Then
-                Dim myxmlres As New MyXML_Result
-                Dim MsCalc As New SteelBeamCalculator
+                Dim myxmlres As New FormulaFormatting.FractionBuilder
+                Dim MsCalc As New SteelDesignChecks.BeamChecker
                 Dim CombName As String = Nothing
 
                 MsCalc.Analyze_SteelBeamComb(MySteelSECT, MYL, MYBC, CombName, SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo.UnitSystem, 0, False, MyXL, DS.ProjectInfo)
@@ -163,13 +163,13 @@ Partial Module MOD_PileSettlementAnalysis
         End Sub
 
 
-        Public Sub CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, ByRef H() As Helical_Anchor, ByRef MyXML1() As MyXML_Result,
+        Public Sub CalculateStructuralCapacityWithCodesStressPointNH_AllPTS(ByRef MyN As Integer, ByRef SP As Helical_Pile, ByRef DS As MOD_DesignSection.DesignSection, ByRef H() As Helical_Anchor, ByRef MyXML1() As FormulaFormatting.FractionBuilder,
                                        ByRef STRP As MOD_HelicalPileResults.StressPoint, ByVal UseMobilizedAxialB As Boolean, ByRef RES As HelicalPileResults, ByRef MyAxLoads As LoadGroup, ByRef HA As Helical_Analysis_Settings)
 
             ' MyXML1 needs an entry for every point in STRP.X. SetMPlsForNonHelicalSections must
             ' run first so the plastic moment arrays are filled.
             For PTSi As Integer = 0 To STRP.X.GetUpperBound(0) 'along the pile
-                MyXML1(PTSi) = New MyXML_Result
+                MyXML1(PTSi) = New FormulaFormatting.FractionBuilder
                 CalculateStructuralCapacityWithCodesStressPointNH(MyN, SP, DS, H, MyXML1(PTSi), STRP, PTSi, HA.UseMobAxialForSTRcheckAxial, RES, MyAxLoads, False, MPLwithConc, MPLwithoutConcrete)
             Next PTSi
 
@@ -185,7 +185,7 @@ Partial Module MOD_PileSettlementAnalysis
             ReDim MPLwithoutConcrete(NN)
 
 
-            Dim myCalc As RCsolver = New RCsolver
+            Dim myCalc As ShearDesign.ShearCalculator = New ShearDesign.ShearCalculator
             Dim ConcCode As ConcreteCode = MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex)
 
 
@@ -213,7 +213,7 @@ Partial Module MOD_PileSettlementAnalysis
                     If ConcrSec.HasSteelBeams Then
 
                         ConcrSec.SetReinforcementLayerAreas()
-                        Dim myxmlsec As New MyXML_Result
+                        Dim myxmlsec As New FormulaFormatting.FractionBuilder
                         Dim NOLFS As New BeamLoad
 
                         myCalc.CompositeSectionSetMplMpls(ConcrSec, ConcCode, myxmlsec, NOLFS, False, False, 0, False, DS.ProjectInfo, False,

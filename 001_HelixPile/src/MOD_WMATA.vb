@@ -18,8 +18,8 @@ Module MOD_WMATA
         ''' exposed height MaxH and the horizontal limit xLIM1 of the influence zone. DR_SIDE &lt;=
         ''' 0 casts the search ray at 135 degrees, otherwise at 45 degrees.
         ''' </summary>
-        Public Shared Function FindMaxElevationWithinInfluenceLine(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef MyI As ProjectInformation, ByRef MaxH As Double, ByRef xLIM1 As Double, ByRef P3 As Project3D_Deep) As Double
-            Dim Ysur As Double = ModMain.Y_Surface(MyW.x, ST)
+        Public Shared Function FindMaxElevationWithinInfluenceLine(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MaxH As Double, ByRef xLIM1 As Double, ByRef P3 As Project3D_Deep) As Double
+            Dim Ysur As Double = Y_Surface(MyW.x, ST)
             ' Clamping to the surface keeps MaxH at zero, never negative, when the wall bottom
             ' lies above ground.
             Dim zB = Math.Min(MyW.ReturnBottom, Ysur)
@@ -28,14 +28,14 @@ Module MOD_WMATA
             Dim betaNotUsed As Double
             Dim constantSlope As Boolean
             If DR_SIDE <= 0 Then
-                constantSlope = ModMain.SingleStageSurfaceAlpha(betaNotUsed, ST, True)
+                constantSlope = SingleStageSurfaceAlpha(betaNotUsed, ST, True)
             Else
-                constantSlope = ModMain.SingleStageSurfaceAlpha(betaNotUsed, ST, False)
+                constantSlope = SingleStageSurfaceAlpha(betaNotUsed, ST, False)
             End If
 
 
-            Dim InterSections As New List(Of NodeTools.NODE)
-            Dim TEMPNODE As NodeTools.NODE
+            Dim InterSections As New List(Of NODE)
+            Dim TEMPNODE As NODE
             Dim AngleVector1 As Double
 
             'I place it two feet below to determine if it is within bearing capacity line
@@ -93,7 +93,7 @@ Module MOD_WMATA
 
                 ' The surface is re-read at the zone limit, so MaxH below is measured from that
                 ' elevation rather than from the wall.
-                Ysur = ModMain.Y_Surface(MyN, xLIM1, ST)
+                Ysur = Y_Surface(MyN, xLIM1, ST)
                 For ii = iTemp To 0 Step -1
                     If ST.SurfaceL(ii).X >= xLIM1 Then
                         Ysur = Math.Max(Ysur, ST.SurfaceL(ii).X)
@@ -109,7 +109,7 @@ Module MOD_WMATA
                 AngleVector1 = 45 * Math.PI / 180
                 InterSections = VectorSurfaceLineIntersect(TEMPNODE, AngleVector1, ST.SurfaceL, False)
                 If InterSections.Count > 0 Then xLIM1 = InterSections(0).X
-                Ysur = ModMain.Y_Surface(MyN, xLIM1, ST)
+                Ysur = Y_Surface(MyN, xLIM1, ST)
                 For ii = 0 To 1 Step -1
                     If ST.SurfaceL(ii).X <= xLIM1 Then
                         Ysur = Math.Max(Ysur, ST.SurfaceL(ii).X)
@@ -135,7 +135,7 @@ Module MOD_WMATA
             Dim LLmin, LLmax As Double
             Dim LL As Double
 
-            Dim YSUR As Double = ModMain.Y_Surface(MyW.x, ST)
+            Dim YSUR As Double = Y_Surface(MyW.x, ST)
             Dim HP As Double = Math.Max(YSUR - MyW.ReturnBottom, 0.0)
             Dim ELSURP As Double
             Dim Z5, Z6 As Double ' end section
@@ -274,17 +274,17 @@ Module MOD_WMATA
 
 
         'TESTED
-        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
 
             ' Builds the default influence zone, then delegates.
             Dim YLIM1 As Double
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             A3 = SetInflunceZoneAsSlidingSurface(MyN, ST, MyW, DR_SIDE, DS, YLIM1, P3)
 
             Call CalculateStripSurcharge(S, MyN, DR_SIDE, ST, MyW, DS, tempUserCode, SoilCaseIndx, UseStandardFactorB, StandardFactor, LF, A3, P3)
 
         End Sub
-        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlidingSurface, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateStripSurcharge(ByRef S As MOD_Surcharges.Surcharge, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As Project3D_Deep)
 
             Dim ITOP As Integer
             Dim y3Dmin, y3Dmax As Double
@@ -322,16 +322,16 @@ Module MOD_WMATA
 
 
         'tested
-        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef P3 As Project3D_Deep)
 
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim YLIM1 As Double
             A3 = SetInflunceZoneAsSlidingSurface(MyN, ST, MyW, DR_SIDE, DS, YLIM1, P3)
             Call CalculateLineLoad(S, MyN, DR_SIDE, ST, MyW, DS, tempUserCode, SoilCaseIndx, UseStandardFactorB, StandardFactor, LF, A3, P3)
 
         End Sub
 
-        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlidingSurface, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateLineLoad(ByRef S As LineLoads.LineLoad, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef inS As SlopeStability2.SlopeAnalysis, ByRef P3 As Project3D_Deep)
 
             Dim ITOP As Integer
             If S.IsOnWall Then Exit Sub
@@ -339,7 +339,7 @@ Module MOD_WMATA
             Dim XX As Double = MyW.x
 
             Dim DQy As Double
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             ' Qy_LineLoad runs on the copy A3, and the total is read back from A3.
             inS.Copy(inS, A3)
             inS.CopySlices(inS, A3)
@@ -359,13 +359,13 @@ Module MOD_WMATA
 
         End Sub
 
-        Public Shared Sub CalculateFootingLoad(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As General_SoilCode, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef y3Dmin As Double, ByRef y3Dmax As Double, ByRef P3 As Project3D_Deep)
+        Public Shared Sub CalculateFootingLoad(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer, ByRef DR_SIDE As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DS As MOD_DesignSection.DesignSection, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef SoilCaseIndx As Integer, ByRef UseStandardFactorB As Boolean, ByRef StandardFactor As Double, ByRef LF As Double, ByRef y3Dmin As Double, ByRef y3Dmax As Double, ByRef P3 As Project3D_Deep)
 
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim YLIM1 As Double
             A3 = SetInflunceZoneAsSlidingSurface(MyN, ST, MyW, DR_SIDE, DS, YLIM1, P3)
             ' DQy is the footing load inside the slice, already multiplied by LF.
-            Dim DQy As Double = LF * MOD_Footings.P_FootingWithinSlice(F, MyN, y3Dmin, y3Dmax, A3.Slices(0).Xs1, A3.Slices(0).Xs2, DS, A3.Slices(0).Zs1, A3.Slices(0).Zs2, P3)
+            Dim DQy As Double = LF * P_FootingWithinSlice(F, MyN, y3Dmin, y3Dmax, A3.Slices(0).Xs1, A3.Slices(0).Xs2, DS, A3.Slices(0).Zs1, A3.Slices(0).Zs2, P3)
 
             If DQy = 0.0 Then Exit Sub
 
@@ -405,9 +405,9 @@ Module MOD_WMATA
         ''' base drops DelSlice below the surface at the wall. xmax is also returned through
         ''' XlimSearch.
         ''' </summary>
-        Public Shared Function SetInflunceZoneAsSlidingSurface(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef XlimSearch As Double, ByRef P3 As Project3D_Deep) As SlidingSurface
+        Public Shared Function SetInflunceZoneAsSlidingSurface(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef XlimSearch As Double, ByRef P3 As Project3D_Deep) As SlopeStability2.SlopeAnalysis
 
-            Dim A3 As New SlidingSurface
+            Dim A3 As New SlopeStability2.SlopeAnalysis
             Dim MaxH, xmax As Double
 
             FindMaxElevationWithinInfluenceLine(MyN, ST, MyW, DR_SIDE, DS.ProjectInfo, MaxH, xmax, P3)
@@ -420,19 +420,19 @@ Module MOD_WMATA
 
             If DR_SIDE <= 0 Then
                 A3.Slices(0).Xs1 = xmax
-                A3.Slices(0).Zs1 = ModMain.Y_Surface(MyN, xmax, ST)
+                A3.Slices(0).Zs1 = Y_Surface(MyN, xmax, ST)
                 Dim ITOP As Integer = ST.SurfaceL.GetUpperBound(0)
                 A3.Slices(0).Xs2 = MyW.x
                 A3.Slices(0).ZT1 = A3.Slices(0).Zs1
-                A3.Slices(0).ZT2 = ModMain.Y_Surface(MyN, MyW.x, ST)
-                A3.Slices(0).Zs2 = ModMain.Y_Surface(MyN, MyW.x, ST) - DelSlice
+                A3.Slices(0).ZT2 = Y_Surface(MyN, MyW.x, ST)
+                A3.Slices(0).Zs2 = Y_Surface(MyN, MyW.x, ST) - DelSlice
             Else
                 A3.Slices(0).Xs2 = xmax
-                A3.Slices(0).Zs2 = ModMain.Y_Surface(MyN, xmax, ST)
+                A3.Slices(0).Zs2 = Y_Surface(MyN, xmax, ST)
                 A3.Slices(0).ZT2 = A3.Slices(0).Zs2
                 A3.Slices(0).Xs1 = MyW.x
-                A3.Slices(0).ZT1 = ModMain.Y_Surface(MyN, MyW.x, ST)
-                A3.Slices(0).Zs1 = ModMain.Y_Surface(MyN, MyW.x, ST) - DelSlice
+                A3.Slices(0).ZT1 = Y_Surface(MyN, MyW.x, ST)
+                A3.Slices(0).Zs1 = Y_Surface(MyN, MyW.x, ST) - DelSlice
             End If
             XlimSearch = xmax
             Return A3

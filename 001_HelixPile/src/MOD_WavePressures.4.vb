@@ -22,7 +22,7 @@ Partial Module MOD_WavePressures
         ''' <param name="tempUserCode">Soil code used for the wave factor.</param>
         ''' <param name="UseStandardFactor">Indicates whether a standard factor is used.</param>
         ''' <param name="StandardFactor">Standard factor used for amplification.</param>
-        Public Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P As Helical_Pile, ByRef MyXML As MyXML_Result, ByRef Wres As WaveResult, AmplifyWavePressures As Boolean, ByRef tempUserCode As General_SoilCode, UseStandardFactor As Boolean, StandardFactor As Double)
+        Public Sub CalculateWavePressures(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P As Helical_Pile, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef Wres As DeformationPlotHelpers.PileRecord, AmplifyWavePressures As Boolean, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, UseStandardFactor As Boolean, StandardFactor As Double)
 
             ' With EnableQuayModule off the sub does nothing and leaves Wres and the report
             ' untouched.
@@ -31,8 +31,8 @@ Partial Module MOD_WavePressures
                 Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
 
                 'Get general data
-                Dim Input As New List(Of Node3D)
-                Input.Add(New Node3D With {.X = P.X, .Y = P.Y, .Z = P.Z})
+                Dim Input As New List(Of SlabReinforcement.SlabPoint)
+                Input.Add(New SlabReinforcement.SlabPoint With {.X = P.X, .Y = P.Y, .Z = P.Z})
                 ' The right ground level is taken equal to the left one, both read at the pile's
                 ' X.
                 Dim ELGL As Double = ModMain.Y_Surface(MyN, Input(0).X, DS.Stages(MyN))

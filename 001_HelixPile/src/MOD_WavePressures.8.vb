@@ -20,7 +20,7 @@ Partial Module MOD_WavePressures
         ''' substitution below never reaches the caller.
         ''' </summary>
         Public Sub GenerateWavePressureBaseValues(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef Wres As MOD_WallResults.WallResults, ByRef ELW As Double, ByRef EL_SUR As Double,
-                                              ByRef MyXML As MOD_XmlResults.MyXML_Result, ByRef SIDE As Integer,
+                                              ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef SIDE As Integer,
                                               ByRef EL_TOP As Double, ByRef EL_MAX As Double, ByRef ELBOT As Double,
                                               ByRef p1_max As Double, ByRef p2_bot As Double, ByRef p3_lowWave As Double,
                                               ByRef EL_3 As Double, MyDesignMethod As Integer, ByRef p2_seaward As Double,
@@ -33,7 +33,7 @@ Partial Module MOD_WavePressures
             End If
 
 
-            Dim ST As StageClass.Stage = DS.Stages(MyN)
+            Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
 
             'assume wave towards dike, set EL to level of current vertical wall in stage
 
@@ -313,7 +313,7 @@ Partial Module MOD_WavePressures
                     'applied for top of a vertical wall below still water level
                     Dim MaxDepth_Cuomo As Double = 1.3 'meters
                     Dim MinDepth_Cuomo As Double = 0.5 'meters
-                    If DS.ProjectInfo.UnitSystem = MODprojectInfo.ProjectInformation.Enum_UnitSystem.units_USA Then
+                    If DS.ProjectInfo.UnitSystem = ProjectInfoHelper.ProjectInfo2.Enum_UnitSystem.units_USA Then
                         ' Converts the metre limits to feet. Example: 1.3 m becomes 4.265 ft. Tavg
                         ' limits are seconds and stay unconverted.
                         MaxDepth_Cuomo = MaxDepth_Cuomo * 3.280839895013123

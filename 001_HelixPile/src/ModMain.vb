@@ -78,7 +78,7 @@ Partial Module ModMain
 
     Public debugLateralAnalysis As Boolean = False
 
-    Public DrawResultsSettings() As DataSeriesSettings
+    Public DrawResultsSettings() As GraphDrawing2.SeriesStyle
 
     Public EnableSoilSpringParameters As Boolean = True
     Public Auto_SoilKP As Boolean = True
@@ -128,11 +128,11 @@ Partial Module ModMain
     Public Show_Soil_CF As Boolean
 
     Public Codes() As MOD_Concrete.DesignCode
-    Public Concrete() As StructuralMaterial
-    Public Steel() As StructuralMaterial
-    Public RebarSteel() As StructuralMaterial
-    Public Timber() As StructuralMaterial
-    Public UserMat() As StructuralMaterial
+    Public Concrete() As MaterialRoutines.Material
+    Public Steel() As MaterialRoutines.Material
+    Public RebarSteel() As MaterialRoutines.Material
+    Public Timber() As MaterialRoutines.Material
+    Public UserMat() As MaterialRoutines.Material
     Public CurrentLanguage As FormLocalizer.LanguageRegistry.LanguageInfo
     Public nDesignSection As Integer
     Public OptionSetActualScale As Boolean
@@ -346,7 +346,7 @@ Partial Module ModMain
     ''' Resets a chart to auto scale over the project extents, with axis titles in the project
     ''' length unit.
     ''' </summary>
-    Public Sub SetDefaultGlobal(ByRef MyG As GraphSetting, MyI As ProjectInformation)
+    Public Sub SetDefaultGlobal(ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2)
         MyG.Xmin = MyI.Left
         MyG.Xmax = MyI.Right
         MyG.UseAutoScale = True

@@ -15,7 +15,7 @@ Module MOD_3D_Project
     ''' Forwards to the current Project3D, so after a new project is assigned this returns that
     ''' project's info and not the old one.
     ''' </summary>
-    Function GeneralInfo() As MODprojectInfo.ProjectInformation
+    Function GeneralInfo() As ProjectInfoHelper.ProjectInfo2
 
 
         Return Project3D.GeneralInfo
@@ -96,7 +96,7 @@ Module MOD_3D_Project
         Public fl_ExportBuildingsAsWallSegments As Boolean = False
 
         'GENERAL INFORMATION
-        Public GeneralInfo As New MODprojectInfo.ProjectInformation
+        Public GeneralInfo As New ProjectInfoHelper.ProjectInfo2
         ''' <summary>
         ''' Not created here and stays Nothing until assigned. ReturnListOfDesignSectionNames,
         ''' HasCPTanalysis, HasSPTanalysis and the CPT import methods all index or loop over it, so
@@ -105,12 +105,12 @@ Module MOD_3D_Project
         Public DesignSections As MOD_DesignSection.DesignSection()
 
 
-        Public SuProfiles As New List(Of MOD_SuProfile.SuProfile)
+        Public SuProfiles As New List(Of ProfileStore.Profile)
 
         Public Soils As New List(Of MODsoils.Soil)
-        Public Borings As New List(Of MOD_BoringClass.Boring)
+        Public Borings As New List(Of BoringHelpers.Boring)
         Public WallSections As New List(Of Object)
-        Public CPTlogs As New List(Of MOD_ImportCPT.CPTlog)
+        Public CPTlogs As New List(Of CptAnalysis.CptSounding)
         Public SPT_Records As New List(Of MOD_SPT.SPT_Record)
         Public DCP_Records As New List(Of MOD_DCP.DCP_Record)
 
@@ -124,7 +124,7 @@ Module MOD_3D_Project
         Public PointLoads As LoadCalculator.PointLoad()
         Public Vehicles As LoadCalculator.Vehicle()
 
-        Public StoneColumnSections As New List(Of MOD_StoneColumn.StoneColumn)
+        Public StoneColumnSections As New List(Of StoneColumnCalculator.StoneColumn)
 
 
         Public GeoTextiles As New List(Of ReinforcementLists.GeoTextile)
@@ -181,7 +181,7 @@ Module MOD_3D_Project
             If (StoneColumnSections.Count <= 0) Then
 
 
-                Dim NewStoneCol As New MOD_StoneColumn.StoneColumn
+                Dim NewStoneCol As New StoneColumnCalculator.StoneColumn
 
                 NewStoneCol.Name = "Encased stone column"
 
@@ -234,7 +234,7 @@ Module MOD_3D_Project
 
             ' The last argument is the element name that ReadToXML matches on; the argument before
             ' it names each item.
-            MOD_StoneColumn.StoneColumn.WriteXMLlist(w, StoneColumnSections, "List", "StoneColumnSections")
+            StoneColumnCalculator.StoneColumn.WriteXMLlist(w, StoneColumnSections, "List", "StoneColumnSections")
             ReinforcementLists.GeoTextile.WriteXMLlist(w, GeoTextiles, "List", "GeoTextiles")
             ' The argument order differs from the two calls above: here the item tag comes before
             ' the list.
@@ -243,7 +243,7 @@ Module MOD_3D_Project
             MOD_PileFins.PileFinConfiguration.WriteListXML(w, PileFinConfigs, "Fins", "PileFinConfigs")
 
             ' SuProfiles take only the section name.
-            MOD_SuProfile.SuProfile.WriteXMLlist(w, SuProfiles, "SuProfiles")
+            ProfileStore.Profile.WriteXMLlist(w, SuProfiles, "SuProfiles")
 
 
             ' This value belongs to MOD_SteelBeams rather than to this project, so it is shared by
@@ -273,12 +273,12 @@ Module MOD_3D_Project
             ' These lists are replaced before reading, so a file that lacks an element gives an
             ' empty list rather than keeping the previous project's data. Soils, Borings, CPTlogs
             ' and the other lists are not touched by this method.
-            StoneColumnSections = New List(Of MOD_StoneColumn.StoneColumn)
+            StoneColumnSections = New List(Of StoneColumnCalculator.StoneColumn)
             GeoTextiles = New List(Of ReinforcementLists.GeoTextile)
             LoadImports = New List(Of MOD_ExternalLoadImporter.ExternalLoadImporter)
             PileFinConfigs = New List(Of MOD_PileFins.PileFinConfiguration)
 
-            SuProfiles = New List(Of MOD_SuProfile.SuProfile)
+            SuProfiles = New List(Of ProfileStore.Profile)
             ' Starts from a new MapReference, so a file without a MapRef element still leaves
             ' MapRef non-Nothing.
             MapRef = New MapDataHelpers.MapData
@@ -292,7 +292,7 @@ Module MOD_3D_Project
 
 
                     Case "StoneColumnSections"
-                        MOD_StoneColumn.StoneColumn.ReadXMLlist(dmjs.ChildNodes, StoneColumnSections)
+                        StoneColumnCalculator.StoneColumn.ReadXMLlist(dmjs.ChildNodes, StoneColumnSections)
 
                     Case "GeoTextiles"
                         ReinforcementLists.GeoTextile.ReadXMLlist(dmjs.ChildNodes, GeoTextiles)
@@ -305,7 +305,7 @@ Module MOD_3D_Project
                         MOD_PileFins.PileFinConfiguration.ReadListXML(dmjs.ChildNodes, PileFinConfigs)
 
                     Case "SuProfiles"
-                        MOD_SuProfile.SuProfile.ReadXMLlist(dmjs.ChildNodes, SuProfiles)
+                        ProfileStore.Profile.ReadXMLlist(dmjs.ChildNodes, SuProfiles)
 
 
                     Case "MapRef"
@@ -1526,7 +1526,7 @@ Module MOD_3D_Project
         ''' valid design section index whose BoringIndex lies inside Borings, because neither is
         ''' checked here.
         ''' </summary>
-        Public Sub ExportAllCPTlistToBoringsAndSoils(ByRef nDES As Integer, ByRef MyCPT As List(Of MOD_ImportCPT.CPTlog),
+        Public Sub ExportAllCPTlistToBoringsAndSoils(ByRef nDES As Integer, ByRef MyCPT As List(Of CptAnalysis.CptSounding),
                                                          Optional ByRef RangePercent As Double = 50.0,
                                                          Optional ByVal MinusStdDevVal As Double = 1.0,
                                                          Optional ByVal MergeAll As Boolean = False,
@@ -1559,9 +1559,9 @@ Module MOD_3D_Project
                     ' The new boring starts as a copy of the boring at CurBoringIndex, with the
                     ' same CopyTo flags as in ExportSingleCPTlog, and is then filled by the
                     ' profiler.
-                    Dim newB As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+                    Dim newB As BoringHelpers.Boring = New BoringHelpers.Boring(False)
 
-                    Dim OriginalB As MOD_BoringClass.Boring = Borings(CurBoringIndex)
+                    Dim OriginalB As BoringHelpers.Boring = Borings(CurBoringIndex)
                     OriginalB.CopyTo(newB, False, True)
 
                     ' Each log's own z is passed as the elevation reference. ResetSoils is False,
@@ -1609,7 +1609,7 @@ Module MOD_3D_Project
         ''' exception inside is caught and dropped, so a failure ends the import silently, and any
         ''' boring already appended by then stays in the list.
         ''' </summary>
-        Public Sub ExportSingleCPTlog(ByRef MyCPT As MOD_ImportCPT.CPTlog,
+        Public Sub ExportSingleCPTlog(ByRef MyCPT As CptAnalysis.CptSounding,
                                   Optional ByRef RangePercent As Double = 50.0,
                                   Optional ByVal MinusStdDevVal As Double = 1.0,
                                   Optional ByVal AskMessages As Boolean = True,
@@ -1678,7 +1678,7 @@ Module MOD_3D_Project
                 AskScriptCode = ("Would you like to add a new borehole for the imported properties? Otherwise, the current boring will be reset.")
 
 
-                Dim newB As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+                Dim newB As BoringHelpers.Boring = New BoringHelpers.Boring(False)
 
 
 
@@ -1687,7 +1687,7 @@ Module MOD_3D_Project
                 ' on an empty list.
                 If (CurBoringIndex > (Borings.Count - 1)) Then 'create a new boring and add it
 
-                    Dim newBoring As New MOD_BoringClass.Boring(False)
+                    Dim newBoring As New BoringHelpers.Boring(False)
                     newBoring.Name = "B1"
                     ' Layer 1 of the placeholder boring is given OCR 1 and Ko 0.5 before it is
                     ' used as the copy source.
@@ -1696,7 +1696,7 @@ Module MOD_3D_Project
                     Borings.Add(newBoring)
 
                 End If
-                Dim OriginalB As MOD_BoringClass.Boring = Borings(CurBoringIndex)
+                Dim OriginalB As BoringHelpers.Boring = Borings(CurBoringIndex)
 
                 ' The profiler works on a copy, so the original boring is unchanged until the
                 ' branch below decides where the result goes.

@@ -2,7 +2,7 @@ Module MOD_SlabStripGenerator
     Public Class SlabStripGenerator
 
         Public Shared Function GenerateSlabStripsRect(ByRef f As MOD_Footings.Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)
-            Dim FT As MOD_Footings.Footing
+            Dim FT As Footing
             FT = f
             Dim myStrips As New List(Of SlabStrip)
             Dim W As Double
@@ -69,7 +69,7 @@ Module MOD_SlabStripGenerator
                     myStrips.Add(GenerateStripAtX(x1, x2, FT.By / 2, -FT.By / 2))
                     iLastCenter = myStrips.Count - 1
                     myStrips(iLastCenter).UsePileRef = True
-                    myStrips(iLastCenter).RefPT = New Node3D With {.X = f.Piles(columnIndices(0)).localX, .Y = f.Piles(columnIndices(0)).localY}
+                    myStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = f.Piles(columnIndices(0)).localX, .Y = f.Piles(columnIndices(0)).localY}
                     myStrips(iLastCenter).PileRefIndex = columnIndices(0)
                     myStrips(iLastCenter).PileRefTag = f.Piles(columnIndices(0)).GetPileName
                     ' A column lying inside or at the right edge of the previous strip (Xr(i) <=
@@ -89,7 +89,7 @@ Module MOD_SlabStripGenerator
                                 myStrips.Add(GenerateStripAtX(x1, x2, FT.By / 2, -FT.By / 2))
                                 iLastCenter = myStrips.Count - 1
                                 myStrips(iLastCenter).UsePileRef = True
-                                myStrips(iLastCenter).RefPT = New Node3D With {.X = f.Piles(columnIndices(i)).localX, .Y = f.Piles(columnIndices(i)).localY}
+                                myStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = f.Piles(columnIndices(i)).localX, .Y = f.Piles(columnIndices(i)).localY}
                                 myStrips(iLastCenter).PileRefIndex = columnIndices(i)
                                 myStrips(iLastCenter).PileRefTag = f.Piles(columnIndices(i)).GetPileName
                             End If
@@ -111,7 +111,7 @@ Module MOD_SlabStripGenerator
                 MyTolProj = 0.25
                 ' Edge gaps narrower than 0.25 (0.1 for unit systems after eUS) are left without a
                 ' strip.
-                If MOD_3D_Project.GeneralInfo().UnitSystem > eUnitSystem.eUS Then MyTolProj = 0.1
+                If GeneralInfo().UnitSystem > eUnitSystem.eUS Then MyTolProj = 0.1
                 If myStrips.Count > 1 Then
                     ' The For limit is read once, so fill strips appended inside the loop are not
                     ' compared as neighbours. Only consecutive column strips are tested.
@@ -158,7 +158,7 @@ Module MOD_SlabStripGenerator
                     myHorStrips.Add(GenerateStripAtY(x1, x2, -FT.BX / 2, FT.BX / 2))
                     iLastCenter = myHorStrips.Count - 1
                     myHorStrips(iLastCenter).UsePileRef = True
-                    myHorStrips(iLastCenter).RefPT = New Node3D With {.X = f.Piles(rowIndices(0)).localX, .Y = f.Piles(rowIndices(0)).localY}
+                    myHorStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = f.Piles(rowIndices(0)).localX, .Y = f.Piles(rowIndices(0)).localY}
                     myHorStrips(iLastCenter).PileRefIndex = rowIndices(0)
                     myHorStrips(iLastCenter).PileRefTag = f.Piles(rowIndices(0)).GetPileName
                     For i = 1 To Yr.Count - 1
@@ -172,7 +172,7 @@ Module MOD_SlabStripGenerator
                                 myHorStrips.Add(GenerateStripAtY(x1, x2, -FT.BX / 2, FT.BX / 2))
                                 iLastCenter = myHorStrips.Count - 1
                                 myHorStrips(iLastCenter).UsePileRef = True
-                                myHorStrips(iLastCenter).RefPT = New Node3D With {.X = f.Piles(rowIndices(i)).localX, .Y = f.Piles(rowIndices(i)).localY}
+                                myHorStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = f.Piles(rowIndices(i)).localX, .Y = f.Piles(rowIndices(i)).localY}
                                 myHorStrips(iLastCenter).PileRefIndex = rowIndices(i)
                                 myHorStrips(iLastCenter).PileRefTag = f.Piles(rowIndices(i)).GetPileName
                             End If
@@ -241,7 +241,7 @@ Module MOD_SlabStripGenerator
         Public Shared Function GenerateStripAtX(ByRef xmin As Double, ByRef xMax As Double,
                                          ByRef Ytop As Double, ByRef YBot As Double) As SlabStrip
             Dim ls As New SlabStrip
-            Dim myseg As SlabStripSegment
+            Dim myseg As StripModel.StripSegment
             ls.RefPT.X = 0.0#
             ls.RefPT.Y = 0.0#
             ls.RefPT.Z = 0.0#
@@ -253,7 +253,7 @@ Module MOD_SlabStripGenerator
             ls.N2.Y = YBot
             ls.N2.X = ls.N1.X
             ls.Width = xMax - xmin
-            myseg = New SlabStripSegment(ls.N1, ls.N2, ls.Width)
+            myseg = New StripModel.StripSegment(ls.N1, ls.N2, ls.Width)
             ls.Strips.Add(myseg)
             Return ls
         End Function
@@ -301,7 +301,7 @@ Module MOD_SlabStripGenerator
         Public Shared Function GenerateStripAtY(ByRef Ymin As Double, ByRef Ymax As Double,
                          ByRef xLEFT As Double, ByRef xRIGHT As Double) As SlabStrip
             Dim ls As New SlabStrip
-            Dim myseg As SlabStripSegment
+            Dim myseg As StripModel.StripSegment
             ls.RefPT.X = 0.0#
             ls.RefPT.Y = 0.0#
             ls.RefPT.Z = 0.0#
@@ -311,7 +311,7 @@ Module MOD_SlabStripGenerator
             ls.N2.Y = ls.N1.Y
             ls.N2.X = xRIGHT
             ls.Width = Ymax - Ymin
-            myseg = New SlabStripSegment(ls.N1, ls.N2, ls.Width)
+            myseg = New StripModel.StripSegment(ls.N1, ls.N2, ls.Width)
             ls.Strips.Add(myseg)
             Return ls
         End Function
@@ -351,7 +351,7 @@ Module MOD_SlabStripGenerator
         End Function
         Public Shared Function GenerateSlabAnyShape(ByRef F As MOD_Footings.Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)
             Dim myStrips As New List(Of SlabStrip)
-            Dim FT As MOD_Footings.Footing = F
+            Dim FT As Footing = F
             Dim MyBaseWidth As Double
             MyBaseWidth = FT.T
             Dim Xmin As Double
@@ -426,7 +426,7 @@ Module MOD_SlabStripGenerator
                     If LS IsNot Nothing Then myStrips.Add(LS)
                     iLastCenter = myStrips.Count - 1
                     myStrips(iLastCenter).UsePileRef = True
-                    myStrips(iLastCenter).RefPT = New Node3D With {.X = F.Piles(columnIndices(0)).localX, .Y = F.Piles(columnIndices(0)).localY}
+                    myStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = F.Piles(columnIndices(0)).localX, .Y = F.Piles(columnIndices(0)).localY}
                     myStrips(iLastCenter).PileRefIndex = columnIndices(0)
                     myStrips(iLastCenter).PileRefTag = F.Piles(columnIndices(0)).GetPileName
 
@@ -443,7 +443,7 @@ Module MOD_SlabStripGenerator
                                     myStrips.Add(LS2)
                                     iLastCenter = myStrips.Count - 1
                                     myStrips(iLastCenter).UsePileRef = True
-                                    myStrips(iLastCenter).RefPT = New Node3D With {.X = F.Piles(columnIndices(i)).localX, .Y = F.Piles(columnIndices(i)).localY}
+                                    myStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = F.Piles(columnIndices(i)).localX, .Y = F.Piles(columnIndices(i)).localY}
                                     myStrips(iLastCenter).PileRefIndex = columnIndices(i)
                                     myStrips(iLastCenter).PileRefTag = F.Piles(columnIndices(i)).GetPileName
 
@@ -461,7 +461,7 @@ Module MOD_SlabStripGenerator
                 dMin_X_Between_Strips = MyBaseWidth / 4
                 Dim MyTolProj As Double
                 MyTolProj = 0.25
-                If MOD_3D_Project.GeneralInfo().UnitSystem > eUnitSystem.eUS Then MyTolProj = 0.1
+                If GeneralInfo().UnitSystem > eUnitSystem.eUS Then MyTolProj = 0.1
                 If myStrips.Count > 1 Then
                     For IC = 0 To myStrips.Count - 2
                         x1 = myStrips(IC).N1.X + myStrips(IC).Width / 2
@@ -512,7 +512,7 @@ Module MOD_SlabStripGenerator
                     If LS IsNot Nothing Then myHorStrips.Add(LS)
                     iLastCenter = myHorStrips.Count - 1
                     myHorStrips(iLastCenter).UsePileRef = True
-                    myHorStrips(iLastCenter).RefPT = New Node3D With {.X = F.Piles(rowIndices(0)).localX, .Y = F.Piles(rowIndices(0)).localY}
+                    myHorStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = F.Piles(rowIndices(0)).localX, .Y = F.Piles(rowIndices(0)).localY}
                     myHorStrips(iLastCenter).PileRefIndex = rowIndices(0)
                     myHorStrips(iLastCenter).PileRefTag = F.Piles(rowIndices(0)).GetPileName
                     For i = 1 To Yr.Count - 1
@@ -529,7 +529,7 @@ Module MOD_SlabStripGenerator
                                     myHorStrips.Add(LS2)
                                     iLastCenter = myHorStrips.Count - 1
                                     myHorStrips(iLastCenter).UsePileRef = True
-                                    myHorStrips(iLastCenter).RefPT = New Node3D With {.X = F.Piles(rowIndices(i)).localX, .Y = F.Piles(rowIndices(i)).localY}
+                                    myHorStrips(iLastCenter).RefPT = New SlabReinforcement.SlabPoint With {.X = F.Piles(rowIndices(i)).localX, .Y = F.Piles(rowIndices(i)).localY}
                                     myHorStrips(iLastCenter).PileRefIndex = rowIndices(i)
                                     myHorStrips(iLastCenter).PileRefTag = F.Piles(rowIndices(i)).GetPileName
                                 End If
@@ -671,8 +671,8 @@ Module MOD_SlabStripGenerator
             For i = 0 To a1y.GetUpperBound(0) Step 2
                 If i + 1 > a1y.Count - 1 Then Exit For
 
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 With N1
                     .X = xIntercept1
                     .Y = a1y(i)
@@ -686,7 +686,7 @@ Module MOD_SlabStripGenerator
                 ' After the loop, N1 and N2 hold the last pair rather than YT1 and YB1.
                 ls.N1 = N1.Clone
                 ls.N2 = N2.Clone
-                Dim myseg As New SlabStripSegment(ls.N1, ls.N2, ls.Width)
+                Dim myseg As New StripModel.StripSegment(ls.N1, ls.N2, ls.Width)
                 ls.Strips.Add(myseg)
 
             Next
@@ -772,8 +772,8 @@ Module MOD_SlabStripGenerator
             ' Crossings are paired along x in the same way as the X version.
             For i = 0 To a1x.GetUpperBound(0) Step 2
                 If i + 1 > a1x.Count - 1 Then Exit For
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 With N1
                     .X = a1x(i)
                     .Y = yIntercept1
@@ -785,7 +785,7 @@ Module MOD_SlabStripGenerator
                 End With
                 ls.N1 = N1.Clone
                 ls.N2 = N2.Clone
-                Dim myS As New SlabStripSegment(ls.N1, ls.N2, ls.Width)
+                Dim myS As New StripModel.StripSegment(ls.N1, ls.N2, ls.Width)
                 ls.Strips.Add(myS)
 
             Next
@@ -794,7 +794,7 @@ Module MOD_SlabStripGenerator
             Return ls
         End Function
 
-        Public Shared Sub CalculateStripsForFooting(ByRef F As MOD_Footings.Footing, ByRef MyI As ProjectInformation, ByRef DS As MOD_DesignSection.DesignSection, ByVal IndxFT As Integer)
+        Public Shared Sub CalculateStripsForFooting(ByRef F As MOD_Footings.Footing, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef DS As MOD_DesignSection.DesignSection, ByVal IndxFT As Integer)
             '*( Calculate obtains the maximum moments (factored) etc. from the results by considering the minimum and maximum design cases.*
             '(  Results are stored within each class                                                 *
             '*************************************************************************************************
@@ -850,8 +850,8 @@ Module MOD_SlabStripGenerator
             F.RAT_MAX_STR = Math.Max(F.RAT_MAX_STR_MOMENT, F.RAT_MAX_STR_SHEAR)
 
         End Sub
-        Public Shared Sub CalculateMomentsForStripSegment(ByRef o As SlabStripSegment, ByRef R As List(Of MOD_PileCapResults.PileCapMeshResults),
-                                                   ByRef MyI As ProjectInformation, ByRef F As MOD_Footings.Footing)
+        Public Shared Sub CalculateMomentsForStripSegment(ByRef o As StripModel.StripSegment, ByRef R As List(Of DeformationPlotHelpers.DeformationPlot),
+                                                   ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As MOD_Footings.Footing)
             '*( Calculate the results of the slab strip segment coordinates and results                           *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
             '*************************************************************************************************
@@ -868,7 +868,7 @@ Module MOD_SlabStripGenerator
             Dim i As Integer
             ' Create one result set per load case in R, so RES(i) lines up with R(i).
             For i = 0 To iMax
-                Dim SSR As New SlabStripResults
+                Dim SSR As New StripModel.StripResults
                 SSR.Reset(n)   'pass the 4 node coordinates for the segment results
                 'now read the Res values and update the coordinates
                 SSR.SetCoordinates(o.N1global, o.N2global, n)
@@ -884,8 +884,8 @@ Module MOD_SlabStripGenerator
             Next
 
         End Sub
-        Public Shared Sub CalculateMomentsForStripSegmentFE(ByRef o As SlabStripSegment, ByRef R As FEpilegroup3D,
-                                                    ByRef MyI As ProjectInformation, ByRef F As MOD_Footings.Footing)
+        Public Shared Sub CalculateMomentsForStripSegmentFE(ByRef o As StripModel.StripSegment, ByRef R As FEpilegroup3D,
+                                                    ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As MOD_Footings.Footing)
             '*( Calculate the results of the slab strip segment coordinates and results                           *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
             '*************************************************************************************************
@@ -903,7 +903,7 @@ Module MOD_SlabStripGenerator
             o.RES.Clear()
             Dim i As Integer
             For i = 0 To Lcs
-                Dim SSR As New SlabStripResults
+                Dim SSR As New StripModel.StripResults
                 SSR.Reset(n)   'pass the 4 node coordinates for the segment results
                 'now read the Res values and update the coordinates
                 SSR.SetCoordinates(o.N1global, o.N2global, n)
@@ -918,8 +918,8 @@ Module MOD_SlabStripGenerator
 
         End Sub
 
-        Public Shared Sub GetSlabStripSegmentTotalMoments(ByRef o As SlabStripResults,
-                                        ByRef Width As Double, ByRef DX As Double, ByRef R As MOD_PileCapResults.PileCapMeshResults)
+        Public Shared Sub GetSlabStripSegmentTotalMoments(ByRef o As StripModel.StripResults,
+                                        ByRef Width As Double, ByRef DX As Double, ByRef R As DeformationPlotHelpers.DeformationPlot)
 
             '!( Get Moments of strip by integration of the slab analysis results,   *
             '(     Only moments are integrated in this section considering contributions from shear and torsion
@@ -941,13 +941,13 @@ Module MOD_SlabStripGenerator
             ' over DX, rounded, at least 1. Example: Width 1.2 and DX 0.25 give 2.4, so N = 2.
             N = CType((0.5 * Width / DX), Integer)
             N = Math.Max(N, 1)
-            Dim NL As New List(Of SlabStripResults)
+            Dim NL As New List(Of StripModel.StripResults)
             Dim j As Integer
             For j = 0 To N - 1
-                Dim SSRL As New SlabStripResults
+                Dim SSRL As New StripModel.StripResults
                 SSRL.Reset(iMax)
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 N1 = o.N1global.Clone
                 N2 = o.N2global.Clone
                 Dim Delta As Double
@@ -961,10 +961,10 @@ Module MOD_SlabStripGenerator
             Next
             Dim k As Integer
             For k = 0 To N
-                Dim SSRL As New SlabStripResults
+                Dim SSRL As New StripModel.StripResults
                 SSRL.Reset(iMax)
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 N1 = o.N1global.Clone
                 N2 = o.N2global.Clone
                 Dim Delta As Double
@@ -1010,7 +1010,7 @@ Module MOD_SlabStripGenerator
             o.Vmax = Mod_Math.Array_FindMax(o.Vxx)
             o.Vmin = Mod_Math.Array_FindMin(o.Vxx)
         End Sub
-        Public Shared Sub GetSlabStripSegmentTotalMomentsFE(ByRef o As SlabStripResults,
+        Public Shared Sub GetSlabStripSegmentTotalMomentsFE(ByRef o As StripModel.StripResults,
                                         ByRef Width As Double, ByRef DX As Double, ByRef R As FEpilegroup3D,
                                         ByRef MyN As Integer)
 
@@ -1034,13 +1034,13 @@ Module MOD_SlabStripGenerator
             Dim N As Integer
             N = CType((0.5 * Width / DX), Integer)
             N = Math.Max(N, 1)
-            Dim NL As New List(Of SlabStripResults)
+            Dim NL As New List(Of StripModel.StripResults)
             Dim j As Integer
             For j = 0 To N - 1
-                Dim SSRL As New SlabStripResults
+                Dim SSRL As New StripModel.StripResults
                 SSRL.Reset(iMax)
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 N1 = o.N1global.Clone
                 N2 = o.N2global.Clone
                 Dim Delta As Double
@@ -1053,10 +1053,10 @@ Module MOD_SlabStripGenerator
             Next
             Dim k As Integer
             For k = 0 To N
-                Dim SSRL As New SlabStripResults
+                Dim SSRL As New StripModel.StripResults
                 SSRL.Reset(iMax)
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 N1 = o.N1global.Clone
                 N2 = o.N2global.Clone
                 Dim Delta As Double
@@ -1094,8 +1094,8 @@ Module MOD_SlabStripGenerator
             o.Vmax = Mod_Math.Array_FindMax(o.Vxx)
             o.Vmin = Mod_Math.Array_FindMin(o.Vxx)
         End Sub
-        Public Shared Sub GetSlabStripSegmentMoment(ByRef o As SlabStripResults,
-                                        ByRef R As MOD_PileCapResults.PileCapMeshResults)
+        Public Shared Sub GetSlabStripSegmentMoment(ByRef o As StripModel.StripResults,
+                                        ByRef R As DeformationPlotHelpers.DeformationPlot)
 
             Dim iMax As Integer
             iMax = o.x.GetUpperBound(0)
@@ -1120,7 +1120,7 @@ Module MOD_SlabStripGenerator
             Next
 
         End Sub
-        Public Shared Sub GetSlabStripSegmentMomentFE(ByRef o As SlabStripResults,
+        Public Shared Sub GetSlabStripSegmentMomentFE(ByRef o As StripModel.StripResults,
                                         ByRef R As FEpilegroup3D, ByRef MyN As Integer)
 
             Dim iMax As Integer
@@ -1142,7 +1142,7 @@ Module MOD_SlabStripGenerator
             Next
 
         End Sub
-        Public Shared Sub CalculateMaxMinFactoredForSlabStripSegment(ByRef o As SlabStripSegment, ByRef DS As MOD_DesignSection.DesignSection)
+        Public Shared Sub CalculateMaxMinFactoredForSlabStripSegment(ByRef o As StripModel.StripSegment, ByRef DS As MOD_DesignSection.DesignSection)
             '*( Calculates the maximum and minimum factored slab strip segment analysis results,              *
             '(  These results are used to design longitudinal and transverse reinforcement                         *
             '*************************************************************************************************
@@ -1161,7 +1161,7 @@ Module MOD_SlabStripGenerator
 
                 ' myIndex limits the case index to NR for the UseWallFS test.
                 myIndex = Math.Min(i, NR)
-                Dim MYSOIL As General_SoilCode
+                Dim MYSOIL As SoilCodeDefaults.SoilCodeSet
                 Reset_SoilCode(MYSOIL)
                 DS.Return_TempUserCode(i, DS.Return_UserCodeIndex, MYSOIL)
                 Dim F As Double = 1.0
@@ -1218,8 +1218,8 @@ Module MOD_SlabStripGenerator
 
                     Dim myAngle As Double = FindAnglefromX(x.N1, x.N2)
 
-                    Dim R_Bot As New ReinforcementSet
-                    Dim R_Top As New ReinforcementSet
+                    Dim R_Bot As New SectionModule.RebarGroup
+                    Dim R_Top As New SectionModule.RebarGroup
                     ' |cos| rounds to 0.0 below 0.05, that is within about 2.9° of ±90°. Such
                     ' segments get the xx sets and all others the yy sets.
                     If Math.Round(Math.Abs(Math.Cos(myAngle)), 1) = 0.0 Then
@@ -1233,9 +1233,9 @@ Module MOD_SlabStripGenerator
                     End If
                     ' The bar count uses the parent strip's width, so every segment of a strip
                     ' gets the same count.
-                    R_Top.N = s.Width * MOD_3D_Project.GeneralInfo().ConvLD / R_Top.Space
+                    R_Top.N = s.Width * GeneralInfo().ConvLD / R_Top.Space
                     R_Top.Ast = R_Top.N * R_Top.R.Ast
-                    R_Bot.N = s.Width * MOD_3D_Project.GeneralInfo().ConvLD / R_Bot.Space
+                    R_Bot.N = s.Width * GeneralInfo().ConvLD / R_Bot.Space
                     R_Bot.Ast = R_Bot.N * R_Bot.R.Ast
                     x.RTOP.Add(R_Top)
                     x.RBOT.Add(R_Bot)
@@ -1243,7 +1243,7 @@ Module MOD_SlabStripGenerator
                 Next
             Next
         End Sub
-        Public Shared Function GenerateConcreteSectionFromStripSeg(ByRef o As SlabStripSegment, ByRef H As Double, ByRef MyI As ProjectInformation) As ConcreteSection
+        Public Shared Function GenerateConcreteSectionFromStripSeg(ByRef o As StripModel.StripSegment, ByRef H As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2) As ConcreteSection
             Dim j As Integer
             GenerateConcreteSectionFromStripSeg = New ConcreteSection(j)
             GenerateConcreteSectionFromStripSeg.H = H
@@ -1265,8 +1265,8 @@ Module MOD_SlabStripGenerator
                 ReDim GenerateConcreteSectionFromStripSeg.RStop(0 To jmax)
 
                 For j = 0 To jmax
-                    GenerateConcreteSectionFromStripSeg.RStop(j) = New ReinforcementSet
-                    Dim RR As ReinforcementSet
+                    GenerateConcreteSectionFromStripSeg.RStop(j) = New SectionModule.RebarGroup
+                    Dim RR As SectionModule.RebarGroup
                     RR = o.RTOP(j).clone
                     ' N is rebuilt from the section width and spacing, at least 1. Example: Bf
                     ' 1200 with spacing 150 gives 8.
@@ -1281,8 +1281,8 @@ Module MOD_SlabStripGenerator
                 ReDim GenerateConcreteSectionFromStripSeg.RSbot(0 To jmax)
 
                 For j = 0 To jmax
-                    GenerateConcreteSectionFromStripSeg.RSbot(j) = New ReinforcementSet
-                    Dim RR As ReinforcementSet
+                    GenerateConcreteSectionFromStripSeg.RSbot(j) = New SectionModule.RebarGroup
+                    Dim RR As SectionModule.RebarGroup
                     RR = o.RBOT(j).clone
                     RR.N = Math.Max((GenerateConcreteSectionFromStripSeg.Bf / RR.Space), 1.0)
                     GenerateConcreteSectionFromStripSeg.RSbot(j) = RR.clone
@@ -1319,7 +1319,7 @@ Module MOD_SlabStripGenerator
 
             Next
         End Sub
-        Public Shared Sub StripSegmentCalculateMcapTopBotUltimate(ByRef o As SlabStripSegment, ByRef CC As ConcreteCode, ByRef Hcap As Double, ByRef MyI As ProjectInformation,
+        Public Shared Sub StripSegmentCalculateMcapTopBotUltimate(ByRef o As StripModel.StripSegment, ByRef CC As ConcreteCode, ByRef Hcap As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                                    ByRef McapTOP As Double, ByRef McapBOT As Double, ByRef vCAPtop As Double, ByRef vCAPbot As Double)
             '**************************************************************
             '* Get The positive and negative moment capacities for each strip segment       *
@@ -1327,13 +1327,13 @@ Module MOD_SlabStripGenerator
             '**************************************************************
             Dim CSB As ConcreteSection = GenerateConcreteSectionFromStripSeg(o, Hcap, MyI)
 
-            Dim CRS1 As New MOD_RCsolver_Calculations.RCsolver
+            Dim CRS1 As New ShearDesign.ShearCalculator
 
-            CSB.Fc = ModMain.Concrete(CSB.ConcMatIndex).Fc
-            CSB.Fy = ModMain.RebarSteel(CSB.RebarMatIndex).Fb
+            CSB.Fc = Concrete(CSB.ConcMatIndex).Fc
+            CSB.Fy = RebarSteel(CSB.RebarMatIndex).Fb
             CSB.Pass_Fcd_Fyd(CC)
-            CSB.E = ModMain.Concrete(CSB.ConcMatIndex).E
-            Dim CL As New MOD_ConcreteDetailSection.ConcreteDetailedSection
+            CSB.E = Concrete(CSB.ConcMatIndex).E
+            Dim CL As New SectionAnalysis.SectionState
             Dim MbotEnv As Double
             Dim MtopEnv As Double
             Dim IsSpecial As Boolean
@@ -1343,15 +1343,15 @@ Module MOD_SlabStripGenerator
             Dim EpsSh As Double
             Dim A_Pol As Double
             Dim phiMAT As Double = GFRP_DesignCode.Return_PHI_MAT(True, True)
-            CL.SetFromConcreteSection(CSB, 0.0, True, True, False, 0, True, 0, ModMain.Concrete, ModMain.RebarSteel, MyI)
-            CL.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, CSB, CC, phiMAT, MyI, False, False, 0.0)
+            CL.SetFromConcreteSection(CSB, 0.0, True, True, False, 0, True, 0, Concrete, ModMain.RebarSteel, MyI)
+            CL.GenerateEnvelope(ModMain.RebarSteel, Concrete, CSB, CC, phiMAT, MyI, False, False, 0.0)
 
             Call CL.DetermineAllowableMomentsFromEnvelope(MbotEnv, MtopEnv, 0.0, True)
             ' Capacities are stored as magnitudes. The checks divide the moment envelopes by these
             ' positive values.
             McapBOT = Math.Abs(MbotEnv)
             McapTOP = Math.Abs(MtopEnv)
-            Dim CRS As New MOD_RCsolver_Calculations.RCsolver
+            Dim CRS As New ShearDesign.ShearCalculator
 
             Dim j As Integer
             ' ACI selects code 2 and EC2 selects 0. Any other code keeps j = 0.
@@ -1362,7 +1362,7 @@ Module MOD_SlabStripGenerator
             End If
             CRS.Code_Selected = j
             Dim mc As Integer = CC.Index
-            Dim BB As New MOD_XmlResults.MyXML_Result
+            Dim BB As New FormulaFormatting.FractionBuilder
 
             Dim BE As New BeamLoad
             BE.Mx = 1.0
@@ -1373,7 +1373,7 @@ Module MOD_SlabStripGenerator
             vCAPtop = CRS.ConcreteSection_ShearCapacity(CSB, CC, BB, BE, False, IsSpecial, T_cap, Mcrack <> 0.0, MyI, UseCrack, 0.0, EpsSh, A_Pol)
 
         End Sub
-        Public Shared Sub GenerateFootingCapBars(ByRef FT As MOD_Footings.Footing, ByRef MyI As ProjectInformation)
+        Public Shared Sub GenerateFootingCapBars(ByRef FT As MOD_Footings.Footing, ByRef MyI As ProjectInfoHelper.ProjectInfo2)
             'dar los bars a los slab strips
             For Each s In FT.SlabStrips
 
@@ -1394,7 +1394,7 @@ Module MOD_SlabStripGenerator
 
                 ' The path is offset by the cover of the xx bottom set, with a negative sign. This
                 ' one offset path trims both top and bottom bars.
-                Dim dIns As Double = -FT.PreferredReinforcements.RBOTxx.C * MOD_3D_Project.GeneralInfo().ConvDX
+                Dim dIns As Double = -FT.PreferredReinforcements.RBOTxx.C * GeneralInfo().ConvDX
                 Dim xrebar() As Double
                 Dim yrebar() As Double
                 Offset_Path(xpath, ypath, xrebar, yrebar, dIns, False)
@@ -1415,7 +1415,7 @@ Module MOD_SlabStripGenerator
 
 
         End Sub
-        Public Shared Sub GenerateBarsSlabStrip(ByRef o As SlabStripSegment, ByRef ELref As Double, ByRef t As Double, ByRef isPileStrip As Boolean, ByRef MyI As ProjectInformation, ByRef st As SlabStrip)
+        Public Shared Sub GenerateBarsSlabStrip(ByRef o As StripModel.StripSegment, ByRef ELref As Double, ByRef t As Double, ByRef isPileStrip As Boolean, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef st As SlabStrip)
             '********************************************************
             '* Generates the reinforcement bars   with coordindates along the slabstrip or the strip segment
             '**************************************************************
@@ -1455,8 +1455,8 @@ Module MOD_SlabStripGenerator
 
                             YT = -0.5 * o.Width + 0.5 * DY + DY * (i - 1)
                             'Now offset
-                            Dim N1 As New Node3D
-                            Dim N2 As New Node3D
+                            Dim N1 As New SlabReinforcement.SlabPoint
+                            Dim N2 As New SlabReinforcement.SlabPoint
                             N1.Z = ELref + R.C * MyI.ConvDX
                             N2.Z = ELref + R.C * MyI.ConvDX
                             N1 = OffSetNode3DRad(st.N1global, YT, ANgB, 0.0)
@@ -1489,7 +1489,7 @@ Module MOD_SlabStripGenerator
                             ' N2.
                             N1.Z = ELref + R.C * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
-                            Dim myrebar As New Rebar3D
+                            Dim myrebar As New StripModel.PlacedRebar
                             myrebar.R = R.R
                             ' The offset and cover are stored on the bar so it can be placed again
                             ' from the strip nodes.
@@ -1527,8 +1527,8 @@ Module MOD_SlabStripGenerator
 
                             YT = -0.5 * o.Width + 0.5 * DY + DY * (i - 1)
                             'Now offset
-                            Dim N1 As New Node3D
-                            Dim N2 As New Node3D
+                            Dim N1 As New SlabReinforcement.SlabPoint
+                            Dim N2 As New SlabReinforcement.SlabPoint
                             N1.Z = ELref + t - R.C * MyI.ConvDX
                             N2.Z = ELref + t - R.C * MyI.ConvDX
                             N1 = OffSetNode3DRad(st.N1global, YT, ANgB, 0.0)
@@ -1557,7 +1557,7 @@ Module MOD_SlabStripGenerator
                             ' the cover.
                             N1.Z = ELref + t - R.C * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
-                            Dim myrebar As New Rebar3D
+                            Dim myrebar As New StripModel.PlacedRebar
                             myrebar.R = R.R
 
                             myrebar.c = YB
@@ -1594,8 +1594,8 @@ Module MOD_SlabStripGenerator
 
                             YT = -0.5 * o.Width + 0.5 * DY + DY * (i - 1)
                             'Now offset
-                            Dim N1 As New Node3D
-                            Dim N2 As New Node3D
+                            Dim N1 As New SlabReinforcement.SlabPoint
+                            Dim N2 As New SlabReinforcement.SlabPoint
                             N1.Z = ELref + R.C * MyI.ConvDX
                             N2.Z = ELref + R.C * MyI.ConvDX
                             ' Bars of non-pile strips follow this segment's own nodes, so they
@@ -1614,7 +1614,7 @@ Module MOD_SlabStripGenerator
 
                             N1.Z = ELref + R.C * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
-                            Dim myrebar As New Rebar3D
+                            Dim myrebar As New StripModel.PlacedRebar
                             myrebar.R = R.R
                             myrebar.c = YB
                             myrebar.offset = YT
@@ -1651,8 +1651,8 @@ Module MOD_SlabStripGenerator
 
                             YT = -0.5 * o.Width + 0.5 * DY + DY * (i - 1)
                             'Now offset
-                            Dim N1 As New Node3D
-                            Dim N2 As New Node3D
+                            Dim N1 As New SlabReinforcement.SlabPoint
+                            Dim N2 As New SlabReinforcement.SlabPoint
                             N1.Z = ELref + t - R.C * MyI.ConvDX
                             N2.Z = ELref + t - R.C * MyI.ConvDX
                             N1 = OffSetNode3DRad(o.N1global, YT, ANgB, 0.0)
@@ -1662,7 +1662,7 @@ Module MOD_SlabStripGenerator
                             N2 = OffSetNode3DRad(N2, -YB, AngT, 0.0)
                             N1.Z = ELref + t - R.C * MyI.ConvDX
                             N2.Z = N1.Z  'put at same level
-                            Dim myrebar As New Rebar3D
+                            Dim myrebar As New StripModel.PlacedRebar
                             myrebar.R = R.R
                             myrebar.offset = YT
                             myrebar.c = YB
@@ -1686,7 +1686,7 @@ Module MOD_SlabStripGenerator
                 Next
             Next
         End Sub
-        Public Shared Sub RepositionSlabStripPlacedRebars(ByRef o As SlabStripSegment, ByRef ELref As Double, ByRef T As Double)
+        Public Shared Sub RepositionSlabStripPlacedRebars(ByRef o As StripModel.StripSegment, ByRef ELref As Double, ByRef T As Double)
             Dim AngT As Double
             AngT = FindAnglefromX(o.N1global, o.N2global)
             Dim ANgB As Double
@@ -1695,8 +1695,8 @@ Module MOD_SlabStripGenerator
             For Each rb In o.RPLACEDbot
                 Dim YT As Double
                 YT = rb.offset
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 N1.Z = ELref + rb.c
                 N2.Z = ELref + rb.c
                 N1 = OffSetNode3DRad(o.N1global, YT, ANgB, 0.0)
@@ -1712,8 +1712,8 @@ Module MOD_SlabStripGenerator
             For Each rb In o.RPLACEDtop
                 Dim YT As Double
                 YT = rb.offset
-                Dim N1 As New Node3D
-                Dim N2 As New Node3D
+                Dim N1 As New SlabReinforcement.SlabPoint
+                Dim N2 As New SlabReinforcement.SlabPoint
                 N1.Z = ELref + T - rb.c
                 N2.Z = ELref + T - rb.c
                 N1 = OffSetNode3DRad(o.N1global, YT, ANgB, 0.0)
@@ -1725,14 +1725,14 @@ Module MOD_SlabStripGenerator
 
             Next
         End Sub
-        Public Shared Sub TrimRebarBar3DInteresected(ByRef xp() As Double, ByRef yp() As Double, ByRef R3 As Rebar3D)
+        Public Shared Sub TrimRebarBar3DInteresected(ByRef xp() As Double, ByRef yp() As Double, ByRef R3 As StripModel.PlacedRebar)
             Dim xt() As Double
             Dim yt() As Double
             ' Only the first two nodes are trimmed, and the bar needs at least two.
             If R3.N.Count > 1 Then
                 If Path_Segment_Intersect_List(xp, yp, R3.N(0).X, R3.N(0).Y, R3.N(1).X, R3.N(1).Y, xt, yt) Then
                     Dim depth As Double = R3.c
-                    Dim G = MOD_3D_Project.GeneralInfo()
+                    Dim G = GeneralInfo()
 
 
                     ' An end outside the path is moved to the nearest intersection with it. Ends
@@ -1899,7 +1899,7 @@ Module MOD_SlabStripGenerator
             Dim HasDesignErrors As Boolean = False
             Dim C_Criteria As Integer
             Dim IsDActuation As Boolean = False  'for Design section
-            Dim MYSOIL As New General_SoilCode
+            Dim MYSOIL As New SoilCodeDefaults.SoilCodeSet
             Dim S As Integer = 0
             MYSOIL.ResetCases(S)
             C_Criteria = -1
@@ -2017,12 +2017,12 @@ Module MOD_SlabStripGenerator
                 Next
 
 
-                Dim cRs1 As New MOD_RCsolver_Calculations.RCsolver
+                Dim cRs1 As New ShearDesign.ShearCalculator
                 cRs1.PassConcreteCodeSettings(ConcreteCodes(DS.ConcCodeIndex), DS.ConcCodeIndex)
                 Dim HasCapDisplacementFailure As Boolean = False
 
-                HasDesignErrors = cRs1.OptimizeConcreteSectionWithMinMaxSpacing(CSB, HasCapDisplacementFailure, MyC, ConcreteCodeIndex, IsDActuation, DS.ProjectInfo, 0.0, False, Wf, vP_u, PHI_c, PHI_s, ModMain.RebarSteel, _
-                                                        ModMain.Concrete, MyResult, DS.SizeStandard, False, False, 1, AddBaseDescribe, TreatAsSlab, MinSpacing, MaxSpacing)
+                HasDesignErrors = cRs1.OptimizeConcreteSectionWithMinMaxSpacing(CSB, HasCapDisplacementFailure, MyC, ConcreteCodeIndex, IsDActuation, DS.ProjectInfo, 0.0, False, Wf, vP_u, PHI_c, PHI_s, RebarSteel, _
+                                                        Concrete, MyResult, DS.SizeStandard, False, False, 1, AddBaseDescribe, TreatAsSlab, MinSpacing, MaxSpacing)
                 ' True means the optimised section is copied to every segment of this strip.
                 If HasDesignErrors = True Then
                     For Each myss In MyS.Strips
@@ -2037,12 +2037,12 @@ Module MOD_SlabStripGenerator
 
             Return HasDesignErrors
         End Function
-        Public Shared Sub PassConcreteSectionToSlabStrip(ByRef o As SlabStripSegment, ByRef C As ConcreteSection, ByRef MyI As ProjectInformation,
+        Public Shared Sub PassConcreteSectionToSlabStrip(ByRef o As StripModel.StripSegment, ByRef C As ConcreteSection, ByRef MyI As ProjectInfoHelper.ProjectInfo2,
                                           ByVal PassTopReinforcement As Boolean, ByVal PassBotReinforcement As Boolean)
             If PassBotReinforcement = True Then
                 o.RBOT.Clear()
                 For i = 0 To C.RSbot.GetUpperBound(0)
-                    Dim R As New ReinforcementSet
+                    Dim R As New SectionModule.RebarGroup
                     R = C.RSbot(i).clone
                     ' With UseSpacing set, bar generation uses the larger of N and width /
                     ' spacing.
@@ -2059,7 +2059,7 @@ Module MOD_SlabStripGenerator
             If PassTopReinforcement = True Then
                 o.RTOP.Clear()
                 For i = 0 To C.RStop.GetUpperBound(0)
-                    Dim R As New ReinforcementSet
+                    Dim R As New SectionModule.RebarGroup
                     R = C.RStop(i).clone
                     R.UseSpacing = True
                     R.Space = o.Width * MyI.ConvLD / R.N
@@ -2163,8 +2163,8 @@ Module MOD_SlabStripGenerator
             ' Create one stage result per entry in F.IsActive, including inactive cases, so
             ' StageRes(i).MyN = i.
             For i = 0 To F.IsActive.GetUpperBound(0)
-                Dim stageres As New PunchingShearStageResults
-                Dim stageResT As New PunchingShearStageResults
+                Dim stageres As New StripModel.ResultGroup
+                Dim stageResT As New StripModel.ResultGroup
                 stageres.MyN = i
                 Dim indxP As Integer = -1
 
@@ -2177,7 +2177,7 @@ Module MOD_SlabStripGenerator
                     indxP += 1
 
                     If p.MyPile.IsActive(i) Then
-                        Dim pv As New PunchingShearPerimeter
+                        Dim pv As New StripModel.LoadCase
                         'there is 1 P.shear perimeter per pile and load case
 
                         pv = GenerateInitialPunchingZone(p, F.T, xF, yF, DS.ProjectInfo, F, indxP, i, False)
@@ -2185,7 +2185,7 @@ Module MOD_SlabStripGenerator
                         ' Only piles with a header plate get a tension perimeter.
                         If p.UseHeaderPlate Then
                             'generate also the tension regionis different it has angle 0 with the vertical or direction same as pile
-                            Dim pvT As New PunchingShearPerimeter
+                            Dim pvT As New StripModel.LoadCase
                             pvT = GenerateInitialPunchingZone(p, F.T, xF, yF, DS.ProjectInfo, F, indxP, i, True)
                             stageResT.Cases.Add(pvT)
 
@@ -2200,8 +2200,8 @@ Module MOD_SlabStripGenerator
             Next
 
         End Sub
-        Public Shared Function GenerateInitialPunchingZone(ByRef p As MOD_Footings.FootingPile, ByRef T As Double, ByRef xF() As Double, ByRef yF() As Double, ByRef MyI As ProjectInformation, ByRef F As MOD_Footings.Footing, ByRef iPILE As Integer, ByRef MyN As Integer, ByVal LookAtTension As Boolean) As PunchingShearPerimeter
-            GenerateInitialPunchingZone = New PunchingShearPerimeter
+        Public Shared Function GenerateInitialPunchingZone(ByRef p As MOD_Footings.FootingPile, ByRef T As Double, ByRef xF() As Double, ByRef yF() As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef F As MOD_Footings.Footing, ByRef iPILE As Integer, ByRef MyN As Integer, ByVal LookAtTension As Boolean) As StripModel.LoadCase
+            GenerateInitialPunchingZone = New StripModel.LoadCase
             Dim PdZ As Double = 0.0  'Plate thickness
             If p.UseHeaderPlate Then
                 If p.PlateT > 0.0 Then PdZ = p.PlateT
@@ -2216,20 +2216,20 @@ Module MOD_SlabStripGenerator
             ' plate do not enter.
             If LookAtTension = True Then dZa = 0.5 * (p.EmbedmentIntoCap) * MyI.ConvDX
 
-            Dim Outerpoly As List(Of Node3D)
+            Dim Outerpoly As List(Of SlabReinforcement.SlabPoint)
             ' Ang turns the pile outline by the footing THETA minus the pile localROT, converted
             ' with RAD.
             Dim dLocalAng As Double = F.THETA - p.localROT
             Dim Ang As Double
             Ang = RAD(dLocalAng)
-            Outerpoly = New List(Of Node3D)
+            Outerpoly = New List(Of SlabReinforcement.SlabPoint)
             Dim LX As Double
             Dim LY As Double
             If p.MyPile.IsHelical Then
                 If p.UseHeaderPlate = False Then
                     With p.MyPile
-                        Outerpoly = ModMain.HelicalAnchors(.MyPile.Index).ReturnCoordinatePath(.X, .Y, MyI.ConvDX, Ang)
-                        If ModMain.HelicalAnchors(.MyPile.Index).SectionType = eHel_Pile_Section_type.Pipe Or ModMain.HelicalAnchors(.MyPile.Index).HasExternalPipe Or ModMain.HelicalAnchors(.MyPile.Index).HasExternalRC Then
+                        Outerpoly = HelicalAnchors(.MyPile.Index).ReturnCoordinatePath(.X, .Y, MyI.ConvDX, Ang)
+                        If HelicalAnchors(.MyPile.Index).SectionType = eHel_Pile_Section_type.Pipe Or HelicalAnchors(.MyPile.Index).HasExternalPipe Or HelicalAnchors(.MyPile.Index).HasExternalRC Then
                         End If
 
 
@@ -2252,9 +2252,9 @@ Module MOD_SlabStripGenerator
                 Dim CSB As New ConcreteSection(S)
 
                 i = p.MyPile.MyPile.Li(0).NonHelicalIndex
-                CopySections(ModMain.NonHelicalSections(i).getConcreteSection, CSB)
-                Dim Rdetail As New MOD_ConcreteDetailSection.ConcreteDetailedSection
-                Rdetail.SetFromConcreteSection(CSB, 0.0, True, False, True, 0, CSB.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
+                CopySections(NonHelicalSections(i).getConcreteSection, CSB)
+                Dim Rdetail As New SectionAnalysis.SectionState
+                Rdetail.SetFromConcreteSection(CSB, 0.0, True, False, True, 0, CSB.IsBeam, 1, Concrete, ModMain.RebarSteel, Project3D.GeneralInfo)
                 Select Case CSB.Type
                     Case eConcreteSectionType.Circular_Composite_RC
                         Select Case CSB.SteelBMS(0).BM.Type
@@ -2290,7 +2290,7 @@ Module MOD_SlabStripGenerator
                     Case Else
                         'generate a path from the concrete composite region
                         For i = 1 To Rdetail.MyPoly.polygons(1).vertex.Count - 1
-                            Outerpoly.Add(New Node3D With {.X = Rdetail.MyPoly.polygons(1).vertex(i).x, .Y = Rdetail.MyPoly.polygons(1).vertex(i).y})
+                            Outerpoly.Add(New SlabReinforcement.SlabPoint With {.X = Rdetail.MyPoly.polygons(1).vertex(i).x, .Y = Rdetail.MyPoly.polygons(1).vertex(i).y})
 
                         Next
 
@@ -2310,7 +2310,7 @@ Module MOD_SlabStripGenerator
 
             End If
             'we need to generate an inner path
-            Dim Innerpoly As New List(Of Node3D)
+            Dim Innerpoly As New List(Of SlabReinforcement.SlabPoint)
             ' Offset the outline by -dZa to get the checked perimeter. The footing outline trims
             ' it below.
             Innerpoly = Offset_NodePathXYplane(Outerpoly, -dZa, False)
@@ -2335,13 +2335,13 @@ Module MOD_SlabStripGenerator
             shortestPath = CalculateShortestPath(OuterFooting, polyInnerPile)
             If shortestPath IsNot Nothing Then
                 For Each gg In shortestPath
-                    Dim NN As New List(Of Node3D)
+                    Dim NN As New List(Of SlabReinforcement.SlabPoint)
                     For Each v In gg.vertex
-                        NN.Add(New Node3D With {.X = v.x, .Y = v.y, .Z = v.z})
+                        NN.Add(New SlabReinforcement.SlabPoint With {.X = v.x, .Y = v.y, .Z = v.z})
 
 
                     Next
-                    Dim myR As New LinePath
+                    Dim myR As New StripModel.PointPath
                     myR.PTS.AddRange(NN)
                     GenerateInitialPunchingZone.PERS.Add(myR)
 
@@ -2349,7 +2349,7 @@ Module MOD_SlabStripGenerator
                 ' An empty result means nothing was trimmed, so the whole offset path is used as a
                 ' closed loop.
                 If shortestPath.Count = 0 Then
-                    Dim Nn As New LinePath
+                    Dim Nn As New StripModel.PointPath
                     Nn.PTS.AddRange(Innerpoly)
                     If Innerpoly.Count > 0 Then
                         ' Close the loop by repeating the first node when the last node does not
@@ -2362,7 +2362,7 @@ Module MOD_SlabStripGenerator
 
             Else
                 'just add the path
-                Dim myR As New LinePath
+                Dim myR As New StripModel.PointPath
                 myR.PTS.AddRange(Innerpoly)
                 If Innerpoly.Count > 0 Then
                     If Not Innerpoly(0).NodeMatchesToPlan(Innerpoly(Innerpoly.Count - 1), 8) Then myR.PTS.Add(Innerpoly(0).Clone)
@@ -2929,13 +2929,13 @@ Module MOD_SlabStripGenerator
             F.PunchingResults.RAT_MAX = 0.0
             If F.MaterialType = eMaterialType.Rock Then Exit Sub
             'Calculate punching zones
-            Dim a As New MOD_RCsolver_Calculations.RCsolver
-            Dim fc As Double = ModMain.Concrete(F.ConcMatIndex).Fc
-            Dim res As New MOD_XmlResults.MyXML_Result
+            Dim a As New ShearDesign.ShearCalculator
+            Dim fc As Double = Concrete(F.ConcMatIndex).Fc
+            Dim res As New FormulaFormatting.FractionBuilder
             ' For ACI codes one stress is used for all perimeters, converted by ConvEA·ConvLD².
             ' For other codes it is recomputed for each perimeter below.
             Dim varstress As Double = a.ACI_318_2019_PunchingShearStressVc(fc, res, DS.ProjectInfo)
-            Dim fy As Double = ModMain.RebarSteel(F.RebarMatIndex).Fb
+            Dim fy As Double = RebarSteel(F.RebarMatIndex).Fb
             varstress = varstress * DS.ProjectInfo.ConvEA * DS.ProjectInfo.ConvLD ^ 2
             Dim NC As Integer
             NC = DS.GetNumberOfStages
@@ -2951,13 +2951,13 @@ Module MOD_SlabStripGenerator
                     'get the factors from the DS
                     If d.REFpt Is Nothing Then
                         ' Without a reference point, the pile position and its Z are used.
-                        d.REFpt = New Node3D With {.X = F.Piles(d.iPILE).MyPile.X, .Y = F.Piles(d.iPILE).MyPile.Y, .Z = F.Piles(d.iPILE).MyPile.MyPile.Z}
+                        d.REFpt = New SlabReinforcement.SlabPoint With {.X = F.Piles(d.iPILE).MyPile.X, .Y = F.Piles(d.iPILE).MyPile.Y, .Z = F.Piles(d.iPILE).MyPile.MyPile.Z}
                     End If
                     Dim MyN As Integer = o.MyN
                     ' MyN2 limits the case index to NC for the UseWallFS test.
                     Dim MyN2 As Integer = Math.Min(MyN, NC)
 
-                    Dim soilC As New General_SoilCode
+                    Dim soilC As New SoilCodeDefaults.SoilCodeSet
                     Reset_SoilCode(soilC)
                     DS.Return_TempUserCode(MyN, DS.Return_UserCodeIndex, soilC)
                     Dim F_WALL As Double = 1.0
@@ -2996,7 +2996,7 @@ Module MOD_SlabStripGenerator
                     Dim MyN As Integer = o.MyN
                     Dim MyN2 As Integer = Math.Min(MyN, NC)
 
-                    Dim soilC As New General_SoilCode
+                    Dim soilC As New SoilCodeDefaults.SoilCodeSet
                     Reset_SoilCode(soilC)
                     DS.Return_TempUserCode(MyN, DS.Return_UserCodeIndex, soilC)
                     Dim F_WALL As Double = 1.0
@@ -3021,7 +3021,7 @@ Module MOD_SlabStripGenerator
                 F.PunchingResults.RAT_MAX = Math.Max(F.PunchingResults.RAT_MAX, o.RAT_MAX)
             Next
         End Sub
-        Public Shared Sub PunchingShearPerimeterCalcCapEtc(ByRef o As PunchingShearPerimeter, ByRef FT As MOD_Footings.Footing, ByRef fvc As Double, ByRef MyI As ProjectInformation, ByRef FS As Double, ByRef MyN As Integer, ByVal OptTensionOnly As Boolean)
+        Public Shared Sub PunchingShearPerimeterCalcCapEtc(ByRef o As StripModel.LoadCase, ByRef FT As MOD_Footings.Footing, ByRef fvc As Double, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef FS As Double, ByRef MyN As Integer, ByVal OptTensionOnly As Boolean)
             ' Lt is the total length of all perimeter pieces.
             Dim Lt As Double = 0.0
             For Each p In o.PERS

@@ -168,21 +168,21 @@ Partial Module ModMain
                          ByVal ELW As Double,
                          ByVal u As Double,
                          ByRef MyST As MOD_StageClass.Stage,
-                         ByRef MyB As MOD_BoringClass.Boring,
+                         ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
                          ByRef MySoils As List(Of MODsoils.Soil),
                          ByRef DS As MOD_DesignSection.DesignSection,
                      ByRef IncludeFieldSurchargesB As Boolean,
                      ByRef UseCustomLines As Boolean,
-                     ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                     ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                         ByRef IncludeSlabsB As Boolean) As Double
 
         ' In custom-line mode a boring is rebuilt at X from the first layer line, using the global
         ' Project3D, and MyB is not used.
         If UseCustomLines Then
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, MOD_3D_Project.Project3D)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, Project3D)
             Return SVE_BASE(MyN, X, Y, ELW, u, MyST, My_BX, AddWaterAboveY, MyU, MySoils, DS, IncludeFieldSurchargesB)
         Else
             Return SVE_BASE(MyN, X, Y, ELW, u, MyST, MyB, AddWaterAboveY, MyU, MySoils, DS, IncludeFieldSurchargesB)
@@ -200,18 +200,18 @@ Partial Module ModMain
                          ByVal ELW As Double,
                          ByVal u As Double,
                          ByRef MyST As MOD_StageClass.Stage,
-                         ByRef MyB As MOD_BoringClass.Boring,
+                         ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
                          ByRef MySoils As List(Of MODsoils.Soil),
                          ByRef DS As MOD_DesignSection.DesignSection,
                      ByRef UseCustomLines As Boolean,
-                     ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                     ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                         ByRef IncludeSlabsB As Boolean,
                         ByRef P3 As Project3D_Deep) As Double
 
         If UseCustomLines Then
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             Return SVE_BASE(MyN, X, Y, ELW, u, MyST, My_BX, AddWaterAboveY, MyU, MySoils, DS, False)
         Else
@@ -229,19 +229,19 @@ Partial Module ModMain
                          ByVal Y As Double,
                          ByVal ELW As Double,
                          ByVal u As Double,
-                         ByRef MyB As MOD_BoringClass.Boring,
+                         ByRef MyB As BoringHelpers.Boring,
                          ByVal AddWaterAboveY As Boolean,
                          ByVal MyU As Integer,
                          ByRef MySoils As List(Of MODsoils.Soil),
                          ByRef DS As MOD_DesignSection.DesignSection,
                          ByRef IncludeFieldSurchargesB As Boolean,
                          ByRef UseCustomLineMode As Boolean,
-                         ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                         ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                          ByRef IncludeSlabsB As Boolean,
                          ByRef P3 As Project3D_Deep) As Double
 
         If UseCustomLineMode Then
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             Try
                 Return SVE_BASE(MyN, X, Y, ELW, u, DS.Stages(MyN), My_BX, AddWaterAboveY, MyU, MySoils, DS, IncludeFieldSurchargesB)
@@ -263,7 +263,7 @@ Partial Module ModMain
                         ByVal ELW As Double,
                         ByVal u As Double,
                         ByRef MyST As MOD_StageClass.Stage,
-                        ByRef MyB As MOD_BoringClass.Boring,
+                        ByRef MyB As BoringHelpers.Boring,
                         ByVal AddWaterAboveY As Boolean, ByVal MyU As Integer,
                         ByRef MySoils As List(Of MODsoils.Soil),
                         ByRef DS As MOD_DesignSection.DesignSection,
@@ -458,9 +458,9 @@ Partial Module ModMain
                               ByRef X As Double,
                               ByRef Z As Double,
                               ByRef DS As MOD_DesignSection.DesignSection,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
-                              ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                              ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                               ByRef UseCustomLineMode As Boolean,
                               ByRef UseSlopeCodeB As Boolean,
@@ -472,7 +472,7 @@ Partial Module ModMain
         If Not UseCustomLineMode Then
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, DS, MyB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, DS, My_BX, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, ForceNailMassParametersB)
         End If
@@ -488,7 +488,7 @@ Partial Module ModMain
                     ' The Su profile adjustment applies only when Z lies in a boring layer, index
                     ' above 0, and the soil is undrained for the stage's mode.
                     If tempLindex > 0 And MySoil.IsUndrainedState(DS.Stages(MyN).UndrainedAnalysis) Then
-                        AdjustForSoilSuProfiles(MySoil, MyB.MyLayers(tempLindex).LayerIndx, MyN, MyB, DS, Z, MOD_3D_Project.Project3D.SuProfiles)
+                        AdjustForSoilSuProfiles(MySoil, MyB.MyLayers(tempLindex).LayerIndx, MyN, MyB, DS, Z, Project3D.SuProfiles)
                     End If
                 End If
             End If
@@ -505,9 +505,9 @@ Partial Module ModMain
                               ByVal X As Double,
                               ByVal Z As Double,
                               ByRef MyST As MOD_StageClass.Stage,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
-                              ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                              ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef UseCustomLineMode As Boolean,
@@ -520,7 +520,7 @@ Partial Module ModMain
         If Not UseCustomLineMode Then
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, MyST, MyB, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, DS.SuProfileTags)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
             DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, P3)
             MySoil = SoilAt_XYZ_BASE(MyN, X, Z, MyST, My_BX, MySoils, tempUserCode, UseRadians, UseSlopeCodeB, DS.SuProfileTags)
         End If
@@ -532,7 +532,7 @@ Partial Module ModMain
                 If DS.SuProfileTags.Count > 0 Then
                     Dim tempLindex As Integer = LayerIndexAtEL(MyB, Z)
                     If tempLindex > 0 And MySoil.IsUndrainedState(DS.Stages(MyN).UndrainedAnalysis) Then
-                        AdjustForSoilSuProfiles(MySoil, MyB.MyLayers(tempLindex).LayerIndx, MyN, MyB, DS, Z, MOD_3D_Project.Project3D.SuProfiles)
+                        AdjustForSoilSuProfiles(MySoil, MyB.MyLayers(tempLindex).LayerIndx, MyN, MyB, DS, Z, Project3D.SuProfiles)
                     End If
                 End If
             End If
@@ -546,9 +546,9 @@ Partial Module ModMain
                               ByRef X As Double,
                               ByRef Z As Double,
                               ByRef MyST As MOD_StageClass.Stage,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
-                              ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                              ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef UseCustomLineMode As Boolean,
@@ -556,7 +556,7 @@ Partial Module ModMain
                               ByRef ForceNailMassParametersB As Boolean) As MODsoils.Soil
 
         ' Uses stage MyN and the global Project3D.
-        Return SoilAt_XYZ(MyN, X, Z, DS.Stages(MyN), MyB, MySoils, tempUserCode, UseRadians, DS, UseCustomLineMode, UseSlopeCodeB, ForceNailMassParametersB, MOD_3D_Project.Project3D)
+        Return SoilAt_XYZ(MyN, X, Z, DS.Stages(MyN), MyB, MySoils, tempUserCode, UseRadians, DS, UseCustomLineMode, UseSlopeCodeB, ForceNailMassParametersB, Project3D)
 
     End Function
 
@@ -564,7 +564,7 @@ Partial Module ModMain
                               ByVal X As Double,
                               ByVal Z As Double,
                               ByRef MyST As MOD_StageClass.Stage,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef DS As MOD_DesignSection.DesignSection,
                               ByRef UseCustomLineMode As Boolean) As Integer
 
@@ -572,8 +572,8 @@ Partial Module ModMain
         If Not UseCustomLineMode Then
             tempID = soilIDAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MOD_3D_Project.Project3D.Soils, MOD_3D_Project.Project3D)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, Project3D.Soils, Project3D)
             tempID = soilIDAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
         End If
         Return tempID
@@ -583,7 +583,7 @@ Partial Module ModMain
     Public Function LayerAt_XYZ_Simple(ByVal MyN As Integer,
                                        ByVal X As Double,
                                        ByVal Z As Double,
-                                       ByRef MyB As MOD_BoringClass.Boring,
+                                       ByRef MyB As BoringHelpers.Boring,
                                        ByRef DS As MOD_DesignSection.DesignSection) As Integer
 
         ' Custom-line mode is taken from DS.
@@ -595,7 +595,7 @@ Partial Module ModMain
                                   ByVal X As Double,
                                   ByVal Z As Double,
                                   ByRef MyST As MOD_StageClass.Stage,
-                                  ByRef MyB As MOD_BoringClass.Boring,
+                                  ByRef MyB As BoringHelpers.Boring,
                                   ByRef DS As MOD_DesignSection.DesignSection,
                                   ByRef UseCustomLineMode As Boolean) As Integer
 
@@ -603,8 +603,8 @@ Partial Module ModMain
         If Not UseCustomLineMode Then
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MOD_3D_Project.Project3D.Soils, MOD_3D_Project.Project3D)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, Project3D.Soils, Project3D)
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
         End If
         Return tempLayerIndex
@@ -615,7 +615,7 @@ Partial Module ModMain
                                   ByVal X As Double,
                                   ByVal Z As Double,
                                   ByRef MyST As MOD_StageClass.Stage,
-                                  ByRef MyB As MOD_BoringClass.Boring,
+                                  ByRef MyB As BoringHelpers.Boring,
                                   ByRef DS As MOD_DesignSection.DesignSection,
                                   ByRef UseCustomLineMode As Boolean) As Integer
 
@@ -626,8 +626,8 @@ Partial Module ModMain
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
             If tempLayerIndex >= 0 Then tempOCR = MyB.OCR(tempLayerIndex)
         Else
-            Dim My_BX As MOD_BoringClass.Boring = New MOD_BoringClass.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MOD_3D_Project.Project3D.Soils, MOD_3D_Project.Project3D)
+            Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, Project3D.Soils, Project3D)
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
             If tempLayerIndex >= 0 Then tempOCR = My_BX.OCR(tempLayerIndex)
         End If
@@ -641,9 +641,9 @@ Partial Module ModMain
                               ByRef X As Double,
                               ByRef Z As Double,
                               ByRef DS As MOD_DesignSection.DesignSection,
-                              ByRef MyB As MOD_BoringClass.Boring,
+                              ByRef MyB As BoringHelpers.Boring,
                               ByRef MySoils As List(Of MODsoils.Soil),
-                              ByRef tempUserCode As MOD_SoilCodes.General_SoilCode,
+                              ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet,
                               ByRef UseRadians As Boolean,
                                 ByRef UseSlopeSearchCode As Boolean,
                                  ByRef UseSoilNailMassB As Boolean) As MODsoils.Soil
@@ -708,7 +708,7 @@ Partial Module ModMain
             ' as set.
             If DS.SuProfileTags.Count > 0 Then
                 If UndrainedSoil Then
-                    AdjustForSoilSuProfiles(tempSoil, MyB.MyLayers(ff).LayerIndx, MyN, MyB, DS, Z, MOD_3D_Project.Project3D.SuProfiles)
+                    AdjustForSoilSuProfiles(tempSoil, MyB.MyLayers(ff).LayerIndx, MyN, MyB, DS, Z, Project3D.SuProfiles)
                 End If
             End If
 

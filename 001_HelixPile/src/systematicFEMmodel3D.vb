@@ -136,7 +136,7 @@ Public Class systematicFEMmodel3D
             F.GetPositiveLoadingDirections(iST1, DS, POS_DIRZ, POS_DIRX, POS_DIRY)
 
 
-            Dim Tempusercode As New General_SoilCode
+            Dim Tempusercode As New SoilCodeDefaults.SoilCodeSet
             Reset_SoilCode(Tempusercode)
             DS.Return_TempUserCode(iST1, DS.Return_UserCodeIndex, Tempusercode)
             ' The load factor is the larger of the live and permanent factors. With AASHTO
@@ -174,7 +174,7 @@ Public Class systematicFEMmodel3D
         Next
 
     End Sub
-    Friend Sub PassAreaLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As General_SoilCode, ByRef DS As MOD_DesignSection.DesignSection, ByRef POZ_DIRZ As Double)
+    Friend Sub PassAreaLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS As MOD_DesignSection.DesignSection, ByRef POZ_DIRZ As Double)
         For j = 0 To F.MyAreaLoads.Count - 1
 
             ' A load with fewer stage entries than there are stages reuses its last entry: with 3
@@ -212,7 +212,7 @@ Public Class systematicFEMmodel3D
         End If
 
     End Sub
-    Friend Sub PassLineLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As General_SoilCode, ByVal POS_DIRX As Integer, ByVal POS_DIRY As Integer, ByRef POS_DIRZ As Integer)
+    Friend Sub PassLineLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef pilegroup As FEpilegroup3D, ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByVal POS_DIRX As Integer, ByVal POS_DIRY As Integer, ByRef POS_DIRZ As Integer)
 
         For ii = 0 To F.MyLinearLoads.Count - 1
             ' The stage index is clamped to the last defined load, as for area loads.
@@ -341,7 +341,7 @@ Public Class systematicFEMmodel3D
     End Sub
     Friend Sub PassSideWallLoadsToPileCapGroup(ByRef F As MOD_Footings.Footing, ByRef iST1 As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef P As FEpilegroup3D, ByRef OptAddUpliftWave As Boolean)
 
-        Dim LL As List(Of MOD_LineLoading.LinearLoad) = MOD_DeepCalculator.DeepCalculatorSimple.GeneratePerimeterWallLineLoadsFootings(F, DS, True, OptAddUpliftWave)
+        Dim LL As List(Of LinearLoadModule.LinearLoad) = MOD_DeepCalculator.DeepCalculatorSimple.GeneratePerimeterWallLineLoadsFootings(F, DS, True, OptAddUpliftWave)
 
         If LL.Count = 0 Then Exit Sub
         For ii = 0 To LL.Count - 1
