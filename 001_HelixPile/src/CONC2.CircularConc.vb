@@ -104,13 +104,13 @@ Friend Class ConcreteOctaSec
     Public Overrides Function CheckMaterialIndexes() As Object
         ' Only the upper end is clamped, so an id beyond a material table falls back to its last
         ' entry.
-        Me.SteelRebarId = System.Math.Min(Me.SteelRebarId, RebarSteel.GetUpperBound(0))
-        Me.ConcreteId = System.Math.Min(Me.ConcreteId, Concrete.GetUpperBound(0))
+        Me.SteelRebarId = System.Math.Min(Me.SteelRebarId, ModMain.RebarSteel.GetUpperBound(0))
+        Me.ConcreteId = System.Math.Min(Me.ConcreteId, ModMain.Concrete.GetUpperBound(0))
     End Function
 
     Public Overrides Function getE()
 
-        Return Concrete(Me.ConcreteId).E
+        Return ModMain.Concrete(Me.ConcreteId).E
 
     End Function
 
@@ -118,7 +118,7 @@ Friend Class ConcreteOctaSec
         'Gross equivalent moment of Inertia for concrete (SAP2000, R18, P178) 
         Me.Ieq = (0.828 * Pow(Me.D, 2)) / 12 * Pow(Me.D, 2) * 0.792893219
         If Me.hasSteelBeams Then
-            Dim Es As Single = Concrete(Me.ConcreteId).E
+            Dim Es As Single = ModMain.Concrete(Me.ConcreteId).E
             For i = 1 To Me.PositionedBeams.Count
                 Dim En As Single = Me.PositionedBeams(i - 1).BM.E
                 Dim Ib As Single, Ia As Single, Eta As Single, Aa As Single
@@ -144,7 +144,7 @@ Friend Class ConcreteOctaSec
         Me.Aeq = (0.828 * Pow(Me.D, 2))
         ' External beams add their area scaled by En/Es; internal beams are left out.
         If Me.hasSteelBeams Then
-            Dim Es As Single = Concrete(Me.ConcreteId).E
+            Dim Es As Single = ModMain.Concrete(Me.ConcreteId).E
             For i = 1 To Me.PositionedBeams.Count
                 If Me.PositionedBeams(i - 1).IsInternal = False Then
                     Dim En As Single = Me.PositionedBeams(i - 1).BM.E
@@ -159,7 +159,7 @@ Friend Class ConcreteOctaSec
         'Gross equivalent Area for concrete and actual area of external steel elements
         Me.Aeq = (0.828 * Pow(Me.D, 2))
         If Me.hasSteelBeams Then
-            Dim Es As Single = Concrete(Me.ConcreteId).E
+            Dim Es As Single = ModMain.Concrete(Me.ConcreteId).E
             For i = 1 To Me.PositionedBeams.Count
                 If Me.PositionedBeams(i - 1).IsInternal = False Then
                     ' The actual steel area of each external beam is added here, unscaled, unlike
@@ -329,7 +329,7 @@ Friend Class ConcreteOctaSec
         x.WriteStartElement("NonHelicalSection")
         x.WriteAttributeString("ID", ID)
         x.WriteElementString("SectionType", SectionType)
-        x.WriteElementString("UnitSystem", Project3D.GeneralInfo.UnitSystem)
+        x.WriteElementString("UnitSystem", MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
         x.WriteElementString("Name", Me.Name)
 
         x.WriteElementString("D", Me.D)
@@ -528,21 +528,21 @@ Friend Class ConcreteOctaSec
     Public Sub ParametrizationConcreteDetailedSection(ByVal ConcCodeIndex)
         DetailedSection = New SectionAnalysis.SectionState
         Dim phi_bar As Double = GFRP_DesignCode.Return_PHI_MAT()
-        SectionConcreteSection.SetFcFy(Concrete, RebarSteel)
+        SectionConcreteSection.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
 
         SectionConcreteSection.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
-        DetailedSection.SetFromConcreteSection(SectionConcreteSection, 0, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
-        DetailedSection.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSection, ConcreteCodes(ConcCodeIndex), phi_bar, Project3D.GeneralInfo)
+        DetailedSection.SetFromConcreteSection(SectionConcreteSection, 0, True, True, True, 0, True, 2, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
+        DetailedSection.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, SectionConcreteSection, ConcreteCodes(ConcCodeIndex), phi_bar, MOD_3D_Project.Project3D.GeneralInfo)
 
         SectionConcreteSectionYY = New ConcreteSection(1)
         ' SectionConcreteSection is the source and the new YY section is the target.
         SectionConcreteSection.Copy(SectionConcreteSectionYY)
 
-        SectionConcreteSectionYY.SetFcFy(Concrete, RebarSteel)
+        SectionConcreteSectionYY.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
         SectionConcreteSectionYY.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
         DetailedSectionYY = New SectionAnalysis.SectionState
-        DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, PI / 2, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
-        DetailedSectionYY.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), phi_bar, Project3D.GeneralInfo, , True, PI / 2)
+        DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, PI / 2, True, True, True, 0, True, 2, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
+        DetailedSectionYY.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), phi_bar, MOD_3D_Project.Project3D.GeneralInfo, , True, PI / 2)
 
     End Sub
     Public Function GetChecks(ByVal Myl, ByVal Fstr1) As Object
@@ -642,13 +642,13 @@ Friend Class ConcreteOctaSec
         ' Concrete weight uses the circle area πD²/4, which is 1963.5 for D = 50. Every beam is
         ' added with Steel(0).g, internal or not. The total is then divided by water unit weight
         ' times ConvG.
-        Dim mc = (Math.PI * Me.D ^ 2 / 4) * Concrete(Me.ConcreteId).g
+        Dim mc = (Math.PI * Me.D ^ 2 / 4) * ModMain.Concrete(Me.ConcreteId).g
         If Me.hasSteelBeams Then
             For jj = 1 To Me.PositionedBeams.Count
-                mc += Steel(0).g * Me.PositionedBeams(jj - 1).BM.A
+                mc += CountryLookup.Steel(0).g * Me.PositionedBeams(jj - 1).BM.A
             Next
         End If
-        Return mc / (Project3D.DesignSections(0).Water.g * Project3D.DesignSections(0).ProjectInfo.ConvG)
+        Return mc / (MOD_3D_Project.Project3D.DesignSections(0).Water.g * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.ConvG)
 
     End Function
 #Region "OpenSeesCodeGeneration"
@@ -673,21 +673,21 @@ Friend Class ConcreteOctaSec
         concrete1.id = materialId
         ' Two identical concrete materials with peak strain 0.002 are written, under ids
         ' materialId and materialId + 1.
-        concrete1.inputconcrete(Concrete(Me.ConcreteId).Fc * convFc, 0.002, Concrete(Me.ConcreteId).E * convE)
+        concrete1.inputconcrete(ModMain.Concrete(Me.ConcreteId).Fc * convFc, 0.002, ModMain.Concrete(Me.ConcreteId).E * convE)
         concrete1.printmaterial(concrete1.id)
 
         Dim concrete2 As New concPopovic
         concrete2.id = materialId + 1
-        concrete2.inputconcrete(Concrete(Me.ConcreteId).Fc * convFc, 0.002, Concrete(Me.ConcreteId).E * convE)
+        concrete2.inputconcrete(ModMain.Concrete(Me.ConcreteId).Fc * convFc, 0.002, ModMain.Concrete(Me.ConcreteId).E * convE)
         concrete2.printmaterial(concrete2.id)
 
         Dim steel3 As New steel01
         steel3.id = materialId + 2
-        steel3.inputsteel(RebarSteel(Me.SteelRebarId).Fc * convFc, RebarSteel(Me.SteelRebarId).E * convE)
+        steel3.inputsteel(ModMain.RebarSteel(Me.SteelRebarId).Fc * convFc, ModMain.RebarSteel(Me.SteelRebarId).E * convE)
         steel3.printmaterial(steel3.id)
 
         Dim myconectublar As New concreteCirc
-        myconectublar.inputConcreteCircular(concrete1.id, concrete2.id, steel3.id, Me.D * convX, Me.hc * convX, Y, X * convA, Concrete(Me.ConcreteId).E * convE)
+        myconectublar.inputConcreteCircular(concrete1.id, concrete2.id, steel3.id, Me.D * convX, Me.hc * convX, Y, X * convA, ModMain.Concrete(Me.ConcreteId).E * convE)
 
 
         Dim I33 As Double
@@ -717,7 +717,7 @@ Friend Class ConcreteOctaSec
         End If
         ' Concrete stiffness is E / 1.4 times the circular inertia πD⁴/64. It is added to I33,
         ' which starts at zero because no beam branch writes to it.
-        I33 += Concrete(Me.ConcreteId).E * convE / 1.4 * (Math.PI * Me.D ^ 4 / 64)
+        I33 += ModMain.Concrete(Me.ConcreteId).E * convE / 1.4 * (Math.PI * Me.D ^ 4 / 64)
 
 
         myconectublar.PrintSection(sectionId, I33)

@@ -27,15 +27,15 @@ Friend Class ConcreteCirHoSec
         Me.ConcreteId = 0
         ' Default bars come from Rebars(1) and Rebars(3), so the table needs at least four
         ' entries. D0 stays 0, a solid section, until set.
-        Me.nameLong = Rebars(3).Name
-        Me.nameTrans = Rebars(1).Name
+        Me.nameLong = MOD_Concrete.Rebars(3).Name
+        Me.nameTrans = MOD_Concrete.Rebars(1).Name
         Me.SteelRebarId = 0
         Me.D = 50.0
         Me.hc = 5.0
         Me.Nlong = 20.0
-        Me.Along = Rebars(3).Ast
+        Me.Along = MOD_Concrete.Rebars(3).Ast
         Me.Nbundle = 1.0
-        Me.Atrans = Rebars(1).Ast
+        Me.Atrans = MOD_Concrete.Rebars(1).Ast
         Me.Strans = 10.0
         Me.ParametrizationConcreteSection()
     End Sub
@@ -43,11 +43,11 @@ Friend Class ConcreteCirHoSec
     Public Overrides Function CheckMaterialIndexes()
         ' Clamps indexes to the current material tables so lookups stay in range after entries are
         ' removed. Negative indexes are not changed.
-        SteelRebarId = Math.Min(SteelRebarId, RebarSteel.GetUpperBound(0))
-        ConcreteId = Math.Min(ConcreteId, Concrete.GetUpperBound(0))
+        SteelRebarId = Math.Min(SteelRebarId, ModMain.RebarSteel.GetUpperBound(0))
+        ConcreteId = Math.Min(ConcreteId, ModMain.Concrete.GetUpperBound(0))
     End Function
     Public Overrides Function getE()
-        Return Concrete(ConcreteId).E
+        Return ModMain.Concrete(ConcreteId).E
     End Function
     Public Overrides Function getI(Optional ByVal percentage As Single = 1.0, Optional ByVal previousSectionId As Integer = 0, Optional ByVal isNonPrismatic As Boolean = False)
         ' Net ring inertia. Example: D=50, D0=20 gives π(6 250 000 − 160 000)/64 ≈ 298 942. Ieq is
@@ -58,7 +58,7 @@ Friend Class ConcreteCirHoSec
         If hasSteelBeams Then
             Dim EbeamY, EbeamY2, Ebeam, Ac As Single
             Dim ICbeamY, IC2beamY2, IrotBeam As Single
-            Dim Ec As Single = Concrete(ConcreteId).E
+            Dim Ec As Single = ModMain.Concrete(ConcreteId).E
             Dim nBeams As Integer = PositionedBeams.Count
             For iBeam = 1 To nBeams
                 Ebeam = PositionedBeams(iBeam - 1).BM.E
@@ -82,7 +82,7 @@ Friend Class ConcreteCirHoSec
         Aeq = Math.PI * D ^ 2.0 / 4.0 - Math.PI * D0 ^ 2.0 / 4.0
         If hasSteelBeams Then
             Dim Ebeam, Ec, ACbeam As Single
-            Ec = Concrete(ConcreteId).E
+            Ec = ModMain.Concrete(ConcreteId).E
             Dim nBeams As Integer = PositionedBeams.Count
             For ibeam = 1 To nBeams
                 If PositionedBeams(ibeam - 1).IsInternal = False Then
@@ -224,7 +224,7 @@ Friend Class ConcreteCirHoSec
     End Sub
     Public Overrides Sub DrawSide(ByRef illustration As PictureBox, ByRef graphics As Graphics, ByRef mybuffer As BufferedGraphics, ByVal Lall As Single, ByVal DL As Single, ByVal Li As Single, ByVal scaleX As Single, ByVal scaleY As Single, ByVal pointofAxis As Single, Optional ByVal isNonPrismatic As Boolean = False, Optional previousSectionId As Integer = 0)
         SideGraphics.define(illustration, illustration.BackColor, True, mybuffer)
-        SideGraphics.inputDrawdata(D * GeneralInfo.ConvDX, Lall, DL, pointofAxis, Li, scaleX, scaleY)
+        SideGraphics.inputDrawdata(D * CountryLookup.GeneralInfo.ConvDX, Lall, DL, pointofAxis, Li, scaleX, scaleY)
         SideGraphics.draw()
     End Sub
 
@@ -232,7 +232,7 @@ Friend Class ConcreteCirHoSec
         x.WriteStartElement("NonHelicalSection")
         x.WriteAttributeString("ID", ID)
         x.WriteElementString("SectionType", Me.SectionType)
-        x.WriteElementString("UnitSystem", Project3D.GeneralInfo.UnitSystem)
+        x.WriteElementString("UnitSystem", MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
         x.WriteElementString("Name", Me.Name)
         x.WriteElementString("D", Me.D)
         x.WriteElementString("D0", Me.D0)
@@ -401,22 +401,22 @@ Friend Class ConcreteCirHoSec
         ' Design strengths must be set before SetFromConcreteSection. Both detailed sections are
         ' built from SectionConcreteSection, so run ParametrizationConcreteSection first when
         ' fields change.
-        SectionConcreteSection.SetFcFy(Concrete, RebarSteel)
+        SectionConcreteSection.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
         SectionConcreteSection.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
-        DetailedSection.SetFromConcreteSection(SectionConcreteSection, 0, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
+        DetailedSection.SetFromConcreteSection(SectionConcreteSection, 0, True, True, True, 0, True, 2, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
         Dim phiMAT = GFRP_DesignCode.Return_PHI_MAT(True, True)
-        DetailedSection.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSection, ConcreteCodes(ConcCodeIndex), phiMAT, Project3D.GeneralInfo)
+        DetailedSection.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, SectionConcreteSection, ConcreteCodes(ConcCodeIndex), phiMAT, MOD_3D_Project.Project3D.GeneralInfo)
 
         ' A copy rotated by π/2 gives the envelope for the second axis. The same phiMAT serves
         ' both.
         SectionConcreteSectionYY = New ConcreteSection(1)
         SectionConcreteSection.Copy(SectionConcreteSectionYY)
-        SectionConcreteSectionYY.SetFcFy(Concrete, RebarSteel)
+        SectionConcreteSectionYY.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
         SectionConcreteSectionYY.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
 
         DetailedSectionYY = New SectionAnalysis.SectionState
-        DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, Math.PI / 2.0, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
-        DetailedSectionYY.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), phiMAT, Project3D.GeneralInfo, , True, Math.PI / 2.0)
+        DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, Math.PI / 2.0, True, True, True, 0, True, 2, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
+        DetailedSectionYY.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), phiMAT, MOD_3D_Project.Project3D.GeneralInfo, , True, Math.PI / 2.0)
 
     End Sub
     ''' <summary>
@@ -435,7 +435,7 @@ Friend Class ConcreteCirHoSec
     End Function
 
     Public Function getConcreteSection()
-        SectionConcreteSection.SetFcFy(Concrete, RebarSteel)
+        SectionConcreteSection.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
         Return SectionConcreteSection
     End Function
     Public Function getDetailedSection()
@@ -470,7 +470,7 @@ Friend Class ConcreteCirHoSec
         ElseIf Type = 2 Then
             Summary = "Section Dimensions"
         ElseIf Type = 3 Then
-            Summary = "Dout=" & D & GeneralInfo.UnitD & ", Din=" & D0 & GeneralInfo.UnitD
+            Summary = "Dout=" & D & CountryLookup.GeneralInfo.UnitD & ", Din=" & D0 & CountryLookup.GeneralInfo.UnitD
             If SectionConcreteSection IsNot Nothing Then
                 Dim rPerc = SectionConcreteSection.ReturnReinforcementPercent
                 If rPerc > 0 Then
@@ -496,7 +496,7 @@ Friend Class ConcreteCirHoSec
         End If
 
         Answer(1, 0) = "Section Dimensions"
-        Answer(1, 1) = "Dout=" & D & GeneralInfo.UnitD & ", Din=" & D0 & GeneralInfo.UnitD
+        Answer(1, 1) = "Dout=" & D & CountryLookup.GeneralInfo.UnitD & ", Din=" & D0 & CountryLookup.GeneralInfo.UnitD
 
         Answer(2, 0) = "Section Reinforcement"
         If Not hasUserDefinedReinforcement Then
@@ -545,8 +545,8 @@ Friend Class ConcreteCirHoSec
     Public numWireSideIndices As Integer = 64
     Public Function SectionVertices(xc, yc, zc, thetax, thetay, thetaz)
         Dim Answer(191) As Single
-        Dim D1 = D * GeneralInfo.ConvDX
-        Dim D2 = D0 * GeneralInfo.ConvDX
+        Dim D1 = D * CountryLookup.GeneralInfo.ConvDX
+        Dim D2 = D0 * CountryLookup.GeneralInfo.ConvDX
         ' The outer ring fills vertices 0–31 (floats 0–95) and the inner ring fills vertices 32–63
         ' (floats 96–191). The index builders rely on that offset of 32. The first point is at
         ' 2π/32 and the last at 2π, so the ring closes on itself.
@@ -647,8 +647,8 @@ Friend Class ConcreteCirHoSec
 
     Public Function SectionWireVertices(xc, yc, zc, thetax, thetay, thetaz, offset)
         Dim Answer(191) As Single
-        Dim D1 = D * GeneralInfo.ConvDX
-        Dim D2 = D0 * GeneralInfo.ConvDX
+        Dim D1 = D * CountryLookup.GeneralInfo.ConvDX
+        Dim D2 = D0 * CountryLookup.GeneralInfo.ConvDX
         For iVertexs = 1 To 32
             Answer(3 * (iVertexs - 1)) = xc + D1 / 2 * Math.Cos(iVertexs / 32 * 2 * Math.PI)
             Answer(3 * (iVertexs - 1) + 1) = yc + D1 / 2 * Math.Sin(iVertexs / 32 * 2 * Math.PI)
@@ -736,25 +736,25 @@ Friend Class ConcreteCirHoSec
     Public Function getMass()
         ' Concrete area times its unit weight, plus each beam area times Steel(0).g with internal
         ' beams included. The sum is divided by the water unit weight times ConvG.
-        Dim Answer As Double = Math.PI * (D ^ 2 - D0 ^ 2) / 4 * Concrete(ConcreteId).g
+        Dim Answer As Double = Math.PI * (D ^ 2 - D0 ^ 2) / 4 * ModMain.Concrete(ConcreteId).g
         If hasSteelBeams Then
             Dim nBeams As Integer = PositionedBeams.Count
             For iBeam = 1 To nBeams
-                Answer = Answer + Steel(0).g * PositionedBeams(iBeam - 1).BM.A
+                Answer = Answer + CountryLookup.Steel(0).g * PositionedBeams(iBeam - 1).BM.A
             Next
         End If
-        Return Answer / (Project3D.DesignSections(0).Water.g * Project3D.DesignSections(0).ProjectInfo.ConvG)
+        Return Answer / (MOD_3D_Project.Project3D.DesignSections(0).Water.g * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.ConvG)
     End Function
     Public Sub GenerateSection(ByRef sectionId As Integer, ByRef materialId As Integer)
-        Dim conv4 = GeneralInfo.ConvDX ^ 4.0
-        Dim conv2 = GeneralInfo.ConvDX ^ 2.0
-        Dim convL = GeneralInfo.ConvDX
+        Dim conv4 = CountryLookup.GeneralInfo.ConvDX ^ 4.0
+        Dim conv2 = CountryLookup.GeneralInfo.ConvDX ^ 2.0
+        Dim convL = CountryLookup.GeneralInfo.ConvDX
         Dim convE As Double
         ' In unit system 1, stresses and moduli are scaled by 1/ConvDX² instead of ConvE.
-        If GeneralInfo.UnitSystem = 1 Then
-            convE = 1.0 / (GeneralInfo.ConvDX ^ 2.0)
+        If CountryLookup.GeneralInfo.UnitSystem = 1 Then
+            convE = 1.0 / (CountryLookup.GeneralInfo.ConvDX ^ 2.0)
         Else
-            convE = GeneralInfo.ConvE
+            convE = CountryLookup.GeneralInfo.ConvE
         End If
         Dim conveC As Double = convE
         Dim longBarArea As Single = Along
@@ -764,21 +764,21 @@ Friend Class ConcreteCirHoSec
 
         Dim matUConcrete As New concPopovic
         matUConcrete.id = materialId
-        matUConcrete.inputconcrete((Concrete(ConcreteId).Fc) * conveC, 0.002, Concrete(ConcreteId).E * convE)
+        matUConcrete.inputconcrete((ModMain.Concrete(ConcreteId).Fc) * conveC, 0.002, ModMain.Concrete(ConcreteId).E * convE)
         matUConcrete.printmaterial(matUConcrete.id)
 
         Dim matTConcrete As New concPopovic
         matTConcrete.id = materialId + 1
-        matTConcrete.inputconcrete((Concrete(ConcreteId).Fc) * conveC, 0.002, Concrete(ConcreteId).E * convE)
+        matTConcrete.inputconcrete((ModMain.Concrete(ConcreteId).Fc) * conveC, 0.002, ModMain.Concrete(ConcreteId).E * convE)
         matTConcrete.printmaterial(matTConcrete.id)
 
         Dim matSteel As New steel01
         matSteel.id = materialId + 2
-        matSteel.inputsteel((RebarSteel(SteelRebarId).Fc) * conveC, (RebarSteel(SteelRebarId).E) * convE)
+        matSteel.inputsteel((ModMain.RebarSteel(SteelRebarId).Fc) * conveC, (ModMain.RebarSteel(SteelRebarId).E) * convE)
         matSteel.printmaterial(matSteel.id)
 
         Dim concreteCirculaHollow As New ConcreteCirHollow
-        concreteCirculaHollow.inputConcreteCircularHollow(matUConcrete.id, matTConcrete.id, matSteel.id, thicknessReal * convL, D * convL, hc * convL, longBarNum, longBarArea * conv2, Concrete(ConcreteId).E * convE)
+        concreteCirculaHollow.inputConcreteCircularHollow(matUConcrete.id, matTConcrete.id, matSteel.id, thicknessReal * convL, D * convL, hc * convL, longBarNum, longBarArea * conv2, ModMain.Concrete(ConcreteId).E * convE)
 
         If hasSteelBeams Then
             For iSection = 1 To PositionedBeams.Count
@@ -798,7 +798,7 @@ Friend Class ConcreteCirHoSec
             Next
         End If
         ' Uses the gross ring inertia only, with steel beams excluded, divided by 1.4.
-        Dim My = Concrete(ConcreteId).E * convE / 1.4 * (Math.PI * (D ^ 4.0) / 64.0 - Math.PI * (thicknessReal ^ 4.0) / 64.0)
+        Dim My = ModMain.Concrete(ConcreteId).E * convE / 1.4 * (Math.PI * (D ^ 4.0) / 64.0 - Math.PI * (thicknessReal ^ 4.0) / 64.0)
 
         concreteCirculaHollow.PrintSection(sectionId, My)
         ' Recorded before the increment, so it names the section just printed.

@@ -83,15 +83,15 @@ Friend Class ConcreteRecSec
         NlongLeft = 0
         NlongRight = 0
 
-        DlongTop = Rebars(3).D
-        DlongBottom = Rebars(3).D
+        DlongTop = MOD_Concrete.Rebars(3).D
+        DlongBottom = MOD_Concrete.Rebars(3).D
         DlongRight = 0
         DlongLeft = 0
 
-        NameLongTop = Rebars(3).Name
-        NameLongBottom = Rebars(3).Name
-        NameTrans = Rebars(1).Name
-        Atrans = Rebars(1).Ast
+        NameLongTop = MOD_Concrete.Rebars(3).Name
+        NameLongBottom = MOD_Concrete.Rebars(3).Name
+        NameTrans = MOD_Concrete.Rebars(1).Name
+        Atrans = MOD_Concrete.Rebars(1).Ast
 
         Strans = 10
         Nstirrups = 1
@@ -105,12 +105,12 @@ Friend Class ConcreteRecSec
     Public Overrides Function CheckMaterialIndexes()
         ' Ids saved against a larger material table are pulled down to the last entry, so indexing
         ' below stays in range. Negative ids are not raised.
-        SteelRebarId = Math.Min(SteelRebarId, RebarSteel.GetUpperBound(0))
-        ConcreteId = Math.Min(ConcreteId, Concrete.GetUpperBound(0))
+        SteelRebarId = Math.Min(SteelRebarId, ModMain.RebarSteel.GetUpperBound(0))
+        ConcreteId = Math.Min(ConcreteId, ModMain.Concrete.GetUpperBound(0))
     End Function
 
     Public Overrides Function getE()
-        Return Concrete(ConcreteId).E
+        Return ModMain.Concrete(ConcreteId).E
     End Function
 
 
@@ -120,7 +120,7 @@ Friend Class ConcreteRecSec
         If hasSteelBeams Then
             Dim Em, Ec As Single
             Dim Ixx, Iyy, Teta, A As Single
-            Ec = Concrete(ConcreteId).E
+            Ec = ModMain.Concrete(ConcreteId).E
             For i = 1 To PositionedBeams.Count
                 Em = PositionedBeams(i - 1).BM.E
                 Ixx = PositionedBeams(i - 1).BM.Ixx
@@ -145,7 +145,7 @@ Friend Class ConcreteRecSec
         If hasSteelBeams Then
             Dim Em, Ec As Single
             Dim Ixx, Iyy, Teta, A As Single
-            Ec = Concrete(ConcreteId).E
+            Ec = ModMain.Concrete(ConcreteId).E
             For i = 1 To PositionedBeams.Count
                 Em = PositionedBeams(i - 1).BM.E
                 Ixx = PositionedBeams(i - 1).BM.Ixx
@@ -170,7 +170,7 @@ Friend Class ConcreteRecSec
         Aeq = W * H
         If hasSteelBeams Then
             Dim Em, Ec As Single
-            Ec = Concrete(ConcreteId).E
+            Ec = ModMain.Concrete(ConcreteId).E
             For i = 1 To PositionedBeams.Count
                 ' Internal beams are left out of the equivalent area. Outer beams add their area
                 ' times Em/Ec.
@@ -188,7 +188,7 @@ Friend Class ConcreteRecSec
         Aeq = W * H
         If hasSteelBeams Then
             Dim Em, Ec As Single
-            Ec = Concrete(ConcreteId).E
+            Ec = ModMain.Concrete(ConcreteId).E
             For i = 1 To PositionedBeams.Count
                 If PositionedBeams(i - 1).IsInternal = True Then
                     Continue For
@@ -354,7 +354,7 @@ Friend Class ConcreteRecSec
 
         SideGraphics.define(illustration, illustration.BackColor, True, mybuffer)
         ' The side view only needs the height, converted by ConvDX.
-        SideGraphics.inputDrawdata(H * GeneralInfo().ConvDX, Lall, DL, pointofAxis, Li, scaleX, scaleY)
+        SideGraphics.inputDrawdata(H * CountryLookup.GeneralInfo().ConvDX, Lall, DL, pointofAxis, Li, scaleX, scaleY)
         SideGraphics.draw()
 
     End Sub
@@ -367,7 +367,7 @@ Friend Class ConcreteRecSec
 
 
 
-        x.WriteElementString("UnitSystem", Project3D.GeneralInfo.UnitSystem)
+        x.WriteElementString("UnitSystem", MOD_3D_Project.Project3D.GeneralInfo.UnitSystem)
         x.WriteElementString("Name", Name)
 
         x.WriteElementString("W", W)
@@ -499,7 +499,7 @@ Friend Class ConcreteRecSec
         ' The name lookup only matters when NameTrans resolves to a bar with a positive area. In
         ' that case its area replaces the Atrans just read, so the stirrup area follows the bar
         ' table rather than the file.
-        Dim TransRebarDiameter As Double = RebarFrom(Rebars, NameTrans).Ast
+        Dim TransRebarDiameter As Double = MOD_Concrete.RebarFrom(MOD_Concrete.Rebars, NameTrans).Ast
         If TransRebarDiameter > 0 And TransRebarDiameter <> Atrans Then
             Atrans = TransRebarDiameter
         End If
@@ -643,8 +643,8 @@ Friend Class ConcreteRecSec
         Me.NlongBottom = Nlong
         Me.NameLongTop = namelong
         Me.NameLongBottom = namelong
-        Me.Atrans = Rebars(0).Ast
-        Me.NameTrans = Rebars(0).Name
+        Me.Atrans = MOD_Concrete.Rebars(0).Ast
+        Me.NameTrans = MOD_Concrete.Rebars(0).Name
         Me.ConcreteId = concreteId
         Me.SteelRebarId = steelrebarId
         ' A single bar cannot be split into top and bottom rows, so it becomes one user layer at
@@ -675,20 +675,20 @@ Friend Class ConcreteRecSec
         Phi = GFRP_DesignCode.Return_PHI_MAT(True, True)
         ' Design strengths must be set on the section before the detailed section and envelope are
         ' generated from it.
-        SectionConcreteSection.SetFcFy(Concrete, RebarSteel)
+        SectionConcreteSection.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
         SectionConcreteSection.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
-        DetailedSection.SetFromConcreteSection(SectionConcreteSection, 0R, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
-        DetailedSection.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSection, ConcreteCodes(ConcCodeIndex), Phi, Project3D.GeneralInfo, False, False, 0R)
+        DetailedSection.SetFromConcreteSection(SectionConcreteSection, 0R, True, True, True, 0, True, 2, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
+        DetailedSection.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, SectionConcreteSection, ConcreteCodes(ConcCodeIndex), Phi, MOD_3D_Project.Project3D.GeneralInfo, False, False, 0R)
         'Transverse---Start
         SectionConcreteSectionYY = New ConcreteSection(1)
         ' The transverse check uses a copy of the same section turned by pi/2, with its own
         ' strengths and envelope.
         SectionConcreteSection.Copy(SectionConcreteSectionYY)
-        SectionConcreteSectionYY.SetFcFy(Concrete, RebarSteel)
+        SectionConcreteSectionYY.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
         SectionConcreteSectionYY.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
         DetailedSectionYY = New SectionAnalysis.SectionState
-        DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, Pi / 2, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
-        DetailedSectionYY.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), Phi, Project3D.GeneralInfo, False, True, Pi / 2)
+        DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, Pi / 2, True, True, True, 0, True, 2, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
+        DetailedSectionYY.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), Phi, MOD_3D_Project.Project3D.GeneralInfo, False, True, Pi / 2)
         'end
     End Sub
     Function GetChecks(Myl, Fstr1)
@@ -707,7 +707,7 @@ Friend Class ConcreteRecSec
 
         ' Strengths are refreshed from the current material tables before the section is handed
         ' out.
-        SectionConcreteSection.SetFcFy(Concrete, RebarSteel)
+        SectionConcreteSection.SetFcFy(ModMain.Concrete, ModMain.RebarSteel)
         Return Me.SectionConcreteSection
 
     End Function
@@ -749,7 +749,7 @@ Friend Class ConcreteRecSec
             quickSummary = "Section Dimensions"
         ElseIf Type = 3 Then
 
-            quickSummary = "B=" & W & GeneralInfo().UnitD & ", H=" & H & GeneralInfo().UnitD & ""
+            quickSummary = "B=" & W & CountryLookup.GeneralInfo().UnitD & ", H=" & H & CountryLookup.GeneralInfo().UnitD & ""
             If SectionConcreteSection IsNot Nothing Then
                 Dim rhoTot As Double = SectionConcreteSection.ReturnReinforcementPercent()
                 If rhoTot > 0 Then
@@ -778,7 +778,7 @@ Friend Class ConcreteRecSec
         End If
         DESs(1, 0) = "Section Dimensions"
 
-        DESs(1, 1) = "B=" & W & GeneralInfo().UnitD & ", H=" & H & GeneralInfo().UnitD
+        DESs(1, 1) = "B=" & W & CountryLookup.GeneralInfo().UnitD & ", H=" & H & CountryLookup.GeneralInfo().UnitD
 
 
         DESs(2, 0) = "Section Reinforcement"
@@ -823,8 +823,8 @@ Friend Class ConcreteRecSec
 
         ' H runs along x and W along y, both scaled by ConvDX. The corners go counter-clockwise
         ' from (-D/2, -B/2).
-        B = W * GeneralInfo().ConvDX
-        D = H * GeneralInfo().ConvDX
+        B = W * CountryLookup.GeneralInfo().ConvDX
+        D = H * CountryLookup.GeneralInfo().ConvDX
 
         Dim sectionVerts() As Single
 
@@ -967,32 +967,32 @@ Friend Class ConcreteRecSec
 
 
     Function getMass()
-        Dim m As Double = W * H * Concrete(ConcreteId).g
+        Dim m As Double = W * H * ModMain.Concrete(ConcreteId).g
         If hasSteelBeams Then
             For i = 1 To PositionedBeams.Count
-                m = m + Steel(0).g * PositionedBeams(i - 1).BM.A
+                m = m + CountryLookup.Steel(0).g * PositionedBeams(i - 1).BM.A
             Next
         End If
         ' Concrete weight uses the gross W*H, and every beam adds Steel(0).g times its area,
         ' internal beams included. The sum is divided by the water unit weight of design section 0
         ' times ConvG.
-        Return m / (Project3D.DesignSections(0).Water.g * Project3D.DesignSections(0).ProjectInfo.ConvG)
+        Return m / (MOD_3D_Project.Project3D.DesignSections(0).Water.g * MOD_3D_Project.Project3D.DesignSections(0).ProjectInfo.ConvG)
     End Function
 
     Sub GenerateSection(ByRef sectionId As Integer, ByRef materialId As Integer)
 
 
         Dim s As Double
-        Dim mm4Con = Math.Pow(GeneralInfo().ConvDX, 4)
-        Dim mm2Con = Math.Pow(GeneralInfo().ConvDX, 2)
-        Dim mmCon = GeneralInfo().ConvDX
+        Dim mm4Con = Math.Pow(CountryLookup.GeneralInfo().ConvDX, 4)
+        Dim mm2Con = Math.Pow(CountryLookup.GeneralInfo().ConvDX, 2)
+        Dim mmCon = CountryLookup.GeneralInfo().ConvDX
 
         ' Strengths and moduli are scaled by s. With UnitSystem 1 this is 1/ConvDX^2, otherwise
         ' ConvE. Lengths use ConvDX, areas its square and inertias its fourth power.
-        If GeneralInfo().UnitSystem = 1 Then
-            s = 1 / Math.Pow(GeneralInfo().ConvDX, 2)
+        If CountryLookup.GeneralInfo().UnitSystem = 1 Then
+            s = 1 / Math.Pow(CountryLookup.GeneralInfo().ConvDX, 2)
         Else
-            s = GeneralInfo().ConvE
+            s = CountryLookup.GeneralInfo().ConvE
         End If
 
         Dim cdefNewPtrCoreConcrete_ = hcH
@@ -1005,20 +1005,20 @@ Friend Class ConcreteRecSec
 
         Dim ConfstDetailingi_ = New concPopovic
         ConfstDetailingi_.id = materialId
-        ConfstDetailingi_.inputconcrete(Concrete(ConcreteId).Fc * s, 0.002, Concrete(ConcreteId).E * s)
+        ConfstDetailingi_.inputconcrete(ModMain.Concrete(ConcreteId).Fc * s, 0.002, ModMain.Concrete(ConcreteId).E * s)
         ConfstDetailingi_.printmaterial(ConfstDetailingi_.id)
         Dim ConfstDetailingi_conf = New concPopovic
         ConfstDetailingi_conf.id = materialId + 1
-        ConfstDetailingi_conf.inputconcrete(Concrete(ConcreteId).Fc * s, 0.002, Concrete(ConcreteId).E * s)
+        ConfstDetailingi_conf.inputconcrete(ModMain.Concrete(ConcreteId).Fc * s, 0.002, ModMain.Concrete(ConcreteId).E * s)
         ConfstDetailingi_conf.printmaterial(ConfstDetailingi_conf.id)
         Dim ConfstDetailingsteel As New steel01
         ConfstDetailingsteel.id = materialId + 2
-        ConfstDetailingsteel.inputsteel(RebarSteel(SteelRebarId).Fc * s, RebarSteel(SteelRebarId).E * s)
+        ConfstDetailingsteel.inputsteel(ModMain.RebarSteel(SteelRebarId).Fc * s, ModMain.RebarSteel(SteelRebarId).E * s)
         ConfstDetailingsteel.printmaterial(ConfstDetailingsteel.id)
         Dim Secti = New ConcreteRec
         Secti.inputConcreteRectangular(ConfstDetailingi_.id, ConfstDetailingi_conf.id, ConfstDetailingsteel.id,
                                              W * mmCon, H * mmCon, cdefNewPtrCoreConcrete_ * mmCon, nTop, 0, AsTop * mm2Con,
-                                              Concrete(ConcreteId).E * s)
+                                              ModMain.Concrete(ConcreteId).E * s)
 
 
         If Me.hasSteelBeams Then
@@ -1048,7 +1048,7 @@ Friend Class ConcreteRecSec
         ' a is the long side and b the short side, so the ratio b/a stays at or below 1. This is
         ' the usual series for a solid rectangle's torsion constant, a*b^3*(1/3 - 0.21*(b/a)*(1 -
         ' b^4/(12*a^4))). For a square, a = b = 1 gives 0.3333 - 0.21*(11/12) = 0.1408.
-        Dim D = Concrete(ConcreteId).E * s / 1.4 * ((aaa) * (bbb) ^ 3) * (1 / 3 - (0.21 * bbb / (aaa)) * (1 - (bbb ^ 4 / (12 * (aaa) ^ 4))))
+        Dim D = ModMain.Concrete(ConcreteId).E * s / 1.4 * ((aaa) * (bbb) ^ 3) * (1 / 3 - (0.21 * bbb / (aaa)) * (1 - (bbb ^ 4 / (12 * (aaa) ^ 4))))
         Secti.PrintSection(sectionId, D)
         Me.OpenseesSectionid = sectionId
         sectionId = sectionId + 1

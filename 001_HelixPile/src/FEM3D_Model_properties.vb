@@ -181,8 +181,8 @@ Public Class FEM3D_Model_properties
                     MinCohesion = 195
                 Case Else
                     MinCohesion = 17
-                    If Project3D.GeneralInfo.UnitSystem > 3 Then
-                        MinCohesion *= DetermineUnitConvertorStress(3, Project3D.GeneralInfo.UnitSystem)
+                    If CountryLookup.Project3D.GeneralInfo.UnitSystem > 3 Then
+                        MinCohesion *= UnitConversions.DetermineUnitConvertorStress(3, CountryLookup.Project3D.GeneralInfo.UnitSystem)
                     End If
             End Select
         End If

@@ -25,7 +25,7 @@ Public Class FRM_PilePlugging
                     GetForm(ModelInfo.DesignSections(parentDS).Stages(staNO).d)
                 Next
                 ResetCalculatedDesignSection(ModelInfo.DesignSections(parentDS), False)
-                ExamineAllLinks(parentDS, ModelInfo.DesignSections)
+                MOD_DesignSection.ExamineAllLinks(parentDS, ModelInfo.DesignSections)
             End If
             'APPLY to All Design Sections
             If ApplyToAllSectionsCheckBox.Checked Then

@@ -758,15 +758,15 @@ Module MOD_Concrete
         RebarToString = R.Name & DIVS & R.Standard & DIVS & R.D & DIVS & R.Ast & vbCrLf
     End Function
     Public Sub RebarFromString(ByRef e As String, ByRef R As Rebar, ByRef DIVS As String, ByRef n As Integer)
-        R.Name = GetTextToCharNew(e, n, DIVS)
+        R.Name = ModMain.GetTextToCharNew(e, n, DIVS)
         ' Names starting with D or F map to the phi prefix. Replace acts on every occurrence of
         ' that letter in the name.
         If R.Name.StartsWith("D") Then R.Name = R.Name.Replace("D", GREEK_PHI)
         If R.Name.StartsWith("F") Then R.Name = R.Name.Replace("F", GREEK_PHI)
 
-        R.Standard = GetTextToCharNew(e, n, DIVS)
-        R.D = GetTextToCharNew(e, n, DIVS)
-        R.Ast = GetTextToCharNew(e, n)
+        R.Standard = ModMain.GetTextToCharNew(e, n, DIVS)
+        R.D = ModMain.GetTextToCharNew(e, n, DIVS)
+        R.Ast = ModMain.GetTextToCharNew(e, n)
         R.IsMesh = False
         ' IsMesh is not stored, so it is rebuilt from the W prefix of wire names.
         If R.Name.StartsWith("W") Then R.IsMesh = True
@@ -869,9 +869,9 @@ Module MOD_Concrete
         Dim Rn As Double
         Dim Asp As Double
         Dim Ff As Double
-        Dim UC As UnitConversion
+        Dim UC As ModMain.UnitConversion
         Dim SL As New ConcreteSection(0)
-        UC = DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
+        UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
         SL_1.Copy(SL)
 
         ' The conversion is applied to SL only, so SL_1 keeps the caller's units. Unit system 1
@@ -1210,13 +1210,13 @@ Module MOD_Concrete
         Dim PHI_M As Double = 0.9
         Dim SC As New ConcreteSection(0)
         Dim Mt As Double, Mut As Double, Pt As Double
-        Dim UC As UnitConversion
+        Dim UC As ModMain.UnitConversion
         S.Copy(SC)
         Mt = M
         Mut = Mu
         Pt = P
         ' UC is only built for other unit systems. In system 1 the values are used as given.
-        If MyU >= 2 Then UC = DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
+        If MyU >= 2 Then UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
         If MyU >= 2 Then
             SC.ModifyUnits(UC, False)
             Mt *= UC.M
@@ -1378,8 +1378,8 @@ Module MOD_Concrete
         Dim PHI_B As Double = 0.9
         Dim Pi1 As Double, ecc As Double, de As Double, et As Double
         Dim SC As New ConcreteSection(0)
-        Dim UC As UnitConversion
-        UC = DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
+        Dim UC As ModMain.UnitConversion
+        UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
         Pa *= UC.F
         S.Copy(SC)
         SC.ModifyUnits(UC, False)
@@ -1524,14 +1524,14 @@ EndOfCalc:
                                                 ByRef MyI As ProjectInfoHelper.ProjectInfo2) As Double
         Dim UserFyLimit As Double = Fy
 
-        Dim UC As UnitConversion
+        Dim UC As ModMain.UnitConversion
         If IsGFRP Then
             ShrinkageReinforcementRatio = GFRP_DesignCode.MinShringageReinf(M, Rs, True, MyI)
             ' 18 is in unit system 1 lengths and is converted when the project uses another
             ' system.
             Smax = 18 'maximum allowed spacing of Shrinkage reinf in according with code
             If MyU <> 1 Then
-                UC = DetermineUnitConvertor(1, MyU)
+                UC = ModMain.DetermineUnitConvertor(1, MyU)
                 Smax *= UC.Dx
             End If
         Else
@@ -1539,7 +1539,7 @@ EndOfCalc:
                 Case 0  'ACI 318-08,10.9.2 AND 2.8.4
                     If MyU <> 1 Then
                         ' The 60 ksi test is made on a converted copy of Fy.
-                        UserFyLimit *= DetermineUnitConvertor(MyU, 1).fc
+                        UserFyLimit *= ModMain.DetermineUnitConvertor(MyU, 1).fc
                     End If
                     If UserFyLimit < 60 Then
                         ShrinkageReinforcementRatio = 0.002
@@ -1550,7 +1550,7 @@ EndOfCalc:
                         ShrinkageReinforcementRatio = Max(ShrinkageReinforcementRatio, 0.0014)
                         Smax = 18 'maximum allowed spacing of Shrinkage reinf in according with code
                         If MyU <> 1 Then
-                            UC = DetermineUnitConvertor(1, MyU)
+                            UC = ModMain.DetermineUnitConvertor(1, MyU)
                             Smax *= UC.Dx
                         End If
                     End If
@@ -1580,7 +1580,7 @@ EndOfCalc:
         Dim Ratio As Double
         Dim RatioUC As Double
         Dim DmaxUC As Double
-        Dim UC As UnitConversion
+        Dim UC As ModMain.UnitConversion
         Dim AAmp As Double
         Dim Art As Double
         Dim DividedM As Double
@@ -1765,7 +1765,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
             If MyI.UnitSystem >= 2 Then
                 ' For other unit systems, SL_P is worked in the base system, with the thickness
                 ' step and limit converted the same way. It is converted back at the end.
-                UC = DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
+                UC = ModMain.DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
 
                 RatioUC = DSslab / UC.Dx
                 DmaxUC = Dmax / UC.Dx
@@ -1863,7 +1863,7 @@ ITERATE2:        'Calc Largest moment, as steel amount is unknown yet
                 End If
 
                 Try
-                    UC = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
+                    UC = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
                     SL_P.ModifyUnits(UC, False)
                 Catch ex As Exception
                     MsgBox(ex.ToString, vbOKOnly, MyProgName & ": ERROR CONVERTING UNITS TEMP SLABS")
@@ -1904,7 +1904,7 @@ EndOfFunction:
         Dim Ratio As Double
         Dim RatioUC As Double
         Dim DmaxUC As Double
-        Dim UC As UnitConversion
+        Dim UC As ModMain.UnitConversion
         Dim AAmp As Double
         Dim Art As Double
         Dim DividedM As Double
@@ -2061,7 +2061,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
             ElseIf MyI.UnitSystem >= 2 Then
 
                 'STEP 1: Calc C  unit conversions
-                UC = DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
+                UC = ModMain.DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
                 Dim TMyI As ProjectInfoHelper.ProjectInfo2
                 ResetProjectInfo(TMyI, 1)
                 RatioUC = DSslab / UC.Dx
@@ -2149,7 +2149,7 @@ ITERATE2:       W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                 End If
 
                 Try
-                    UC = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
+                    UC = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
                     SL_P.ModifyUnits(UC, False)
                 Catch EX As Exception
                     MsgBox(EX.ToString, vbOKOnly, MyProgName & ": ERROR CONVERTING UNITS TEMP SLABS")
@@ -2188,7 +2188,7 @@ EndOfFunction:
         Dim Ratio As Double
         Dim RatioUC As Double
         Dim DmaxUC As Double
-        Dim UC As UnitConversion
+        Dim UC As ModMain.UnitConversion
         Dim AAmp As Double
         Dim Art As Double
         Dim DividedM As Double
@@ -2353,7 +2353,7 @@ ITERATE:        'Calc Largest moment, as steel amount is unknown yet
             ElseIf MyI.UnitSystem >= 2 Then
 
                 'STEP 1: Calc C  unit conversions
-                UC = DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
+                UC = ModMain.DetermineUnitConvertor(UnitConvert(MyI.UnitSystem - 1), UnitConvert(0))
                 ' TMyI is reset with unit system 1 and passed to CIRCOL_Mult, since SL_P is now in
                 ' the base system.
                 Dim TMyI As ProjectInfoHelper.ProjectInfo2
@@ -2446,7 +2446,7 @@ ITERATE_II:     W = W_Slab(SL_P, 1, MyI, WTS * UC.g)
                 End If
 
                 Try
-                    UC = DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
+                    UC = ModMain.DetermineUnitConvertor(UnitConvert(0), UnitConvert(MyI.UnitSystem - 1))
                     SL_P.ModifyUnits(UC, False)
                 Catch EX As Exception
                     MsgBox(EX.ToString, vbOKOnly, MyProgName & ": ERROR CONVERTING UNITS TEMP SLABS")
@@ -3629,7 +3629,7 @@ EndOfFunction:
         Dim ST As New SectionModule.ConcreteSection(0)
         Dim P1 As Double
         Dim PMAX As Double
-        Dim UC As UnitConversion
+        Dim UC As ModMain.UnitConversion
         Dim MM As ProjectInfoHelper.ProjectInfo2
         Dim EyREB As Double
         Dim FspyConv As Double
@@ -3642,7 +3642,7 @@ EndOfFunction:
         P1 = Paxial
         If MyU >= 2 Then
             'Converts X to ft
-            UC = DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
+            UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))
             ST.ModifyUnits(UC, False)
             EyREB *= UC.E
             Paxial *= UC.F
@@ -3864,7 +3864,7 @@ firstExit:
         Dim Smax As Double
         Dim VsMax As Double
         Dim Ag As Double
-        Dim UC As UnitConversion
+        Dim UC As ModMain.UnitConversion
         Dim FY_1 As Double
         Dim VuTOT As Double
 
@@ -3876,7 +3876,7 @@ firstExit:
         ' Two legs of the transverse bar count toward Av.
         Av = SL.Rv.Ast * 2 '9Jul14 Av for shear. RT is used for torsion.
         If MyU >= 2 Then
-            UC = DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))  ' Will convert to L1 units
+            UC = ModMain.DetermineUnitConvertor(UnitConvert(MyU - 1), UnitConvert(0))  ' Will convert to L1 units
             SL1.ModifyUnits(UC, False)
             Vu *= UC.F
             Nu *= UC.F
@@ -4074,12 +4074,12 @@ exhand:
         Dim S As ConcreteSection = New ConcreteSection(0)
         Dim Av As Double = Av1
         Dim Sv As Double = Sv1
-        Dim UC As UnitConversion
+        Dim UC As ModMain.UnitConversion
         SL.Copy(S)
         Try
             If MyI.UnitSystem >= 2 Then 'make an L1 replica
                 UN = MyI.UnitSystem
-                UC = DetermineUnitConvertor(UnitConvert(UN - 1), UnitConvert(0)) ' converts to L1
+                UC = ModMain.DetermineUnitConvertor(UnitConvert(UN - 1), UnitConvert(0)) ' converts to L1
                 S.ModifyUnits(UC, False)
                 Sv *= UnitConvert(UN - 1).Dx / UnitConvert(0).Dx
                 Av *= UnitConvert(UN - 1).A / UnitConvert(0).A
@@ -4123,7 +4123,7 @@ exhand:
         Dim S As ConcreteSection = New ConcreteSection(0)
         Dim Av As Double = 0.0#
         Dim Sv As Double = SL.Sv
-        Dim UC As UnitConversion
+        Dim UC As ModMain.UnitConversion
         'Sometimes selected rebars have 0 capacity
         Try
             ' Rv.Ast = 0.2 with Bf = 12 and Sh = 6 gives Av = 0.4.
@@ -4136,7 +4136,7 @@ exhand:
         Try
             If MyI.UnitSystem >= 2 Then 'make an L1 replica
                 UN = MyI.UnitSystem
-                UC = DetermineUnitConvertor(UnitConvert(UN - 1), UnitConvert(0)) '0=L1 converts to L1
+                UC = ModMain.DetermineUnitConvertor(UnitConvert(UN - 1), UnitConvert(0)) '0=L1 converts to L1
                 S.ModifyUnits(UC, False)
                 Sv *= UnitConvert(UN - 1).Dx / UnitConvert(0).Dx
                 Av *= UnitConvert(UN - 1).A / UnitConvert(0).A

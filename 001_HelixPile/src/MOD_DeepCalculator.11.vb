@@ -244,12 +244,12 @@ Partial Module MOD_DeepCalculator
             End If
         End Sub
         Public Shared Function GetTotalSideWallLoad(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer) As NodeTools.NODE
-            Dim tot As New NODE()
+            Dim tot As New NodeTools.NODE()
             If F.IsActive(MyN) = False Then Return tot
             If F.UseSideWalls = False Then Return tot
             For Each w As PerimeterWall In F.SideWalls
                 For Each ww In w.RES
-                    Dim t1 As New NODE
+                    Dim t1 As New NodeTools.NODE
                     t1 = ww.CalculateTotalForceXY(MyN, 0)
                     tot.X += t1.X
                     tot.Y += t1.Y
@@ -262,7 +262,7 @@ Partial Module MOD_DeepCalculator
         ''' -1. A load along +X gives X = -1, Y = -1.
         ''' </summary>
         Public Shared Function GetFootingDrivingDirectionsXY(ByRef F As MOD_Footings.Footing, ByRef MyN As Integer) As NodeTools.NODE
-            Dim DirXY As New NODE
+            Dim DirXY As New NodeTools.NODE
             Dim RotXY As Double = GetFootingLoadingDirection(F, MyN)
             DirXY.X = Math.Cos(RotXY)
             DirXY.Y = Math.Sin(RotXY)
@@ -286,10 +286,10 @@ Partial Module MOD_DeepCalculator
                                          ByRef MySL As List(Of Soil),
                                          ByRef UserSoilCodeIndex1 As SoilCodeDefaults.SoilCodeSet)
 
-            Dim LcBoring As New Boring(False)
+            Dim LcBoring As New BoringHelpers.Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(LcBoring, False, False)
             Dim ScratchWriter As New FileUtilities.LogFile()
-            Dim myList As New List(Of Stage)
+            Dim myList As New List(Of MOD_StageClass.Stage)
             'temporary soil parameters and propertied used for spring calculations
             For i As Integer = 0 To DS.GetNumberOfStages()
                 myList.Add(DS.Stages(i))
@@ -308,7 +308,7 @@ Partial Module MOD_DeepCalculator
             Dim xx As Boolean = True
 
             If Math.Cos(w.RES.xAxisRAD) < 0.0 Then xx = False
-            Dim SurfaceAngle As Double = SurfaceAngle_AtX(MyN, DS.Stages(MyN), xx, w.RES.x)
+            Dim SurfaceAngle As Double = ModMain.SurfaceAngle_AtX(MyN, DS.Stages(MyN), xx, w.RES.x)
             ' Slope counts in proportion to the axis x component: 0.2 rad on an axis at 60 degrees
             ' becomes 0.1, and an axis along y sees none.
             SurfaceAngle *= Math.Abs(Math.Cos(w.RES.xAxisRAD))
@@ -324,9 +324,9 @@ Partial Module MOD_DeepCalculator
             Dim KangleA As Double = Math.PI / 2
             Dim Beta As Double = 0
 
-            Dim Ka As Double = Coulomb_Ka(s.Fr(MyN), KangleA, aSUR, Beta, True, True)
+            Dim Ka As Double = MODsoils.Coulomb_Ka(s.Fr(MyN), KangleA, aSUR, Beta, True, True)
             ' Kp uses the stage's seismic accelerations; Ka does not.
-            Dim Kp As Double = Lancellota_Kp(s.Fr(MyN), aSUR, Beta, True, True, ST.EQ_ax, ST.EQ_az)
+            Dim Kp As Double = MODsoils.Lancellota_Kp(s.Fr(MyN), aSUR, Beta, True, True, ST.EQ_ax, ST.EQ_az)
 
             ' Cohesion lowers active stress but not below zero: Ka = 0.33, Sv = 100 and c = 10
             ' give 33 - 11.5 = 21.5.
@@ -366,11 +366,11 @@ Partial Module MOD_DeepCalculator
         ''' </summary>
         Public Shared Sub SetPileCapSideWallPressures(ByRef F As MOD_Footings.Footing, ByRef DS As MOD_DesignSection.DesignSection, ByRef P3 As Project3D_Deep)
             If F.UseSideWalls = False Then Exit Sub 'no side walls
-            Dim tempStages As New List(Of Stage)
+            Dim tempStages As New List(Of MOD_StageClass.Stage)
             For i As Integer = 0 To DS.GetNumberOfStages()
                 tempStages.Add(DS.Stages(i))
             Next
-            Dim tempBoring As New Boring(False)
+            Dim tempBoring As New BoringHelpers.Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(tempBoring, False, False)
             Dim tempSoils As New List(Of Soil)
             For Each s As Soil In P3.Soils
@@ -402,7 +402,7 @@ Partial Module MOD_DeepCalculator
             ' added afterwards.
             Dim SoilCodeStrengthF As Double = 1.0 'all strengths are calculated using default strengthening factors
             Dim EarthQuakeActive As Boolean = False
-            Dim tempBoring As New Boring(False)
+            Dim tempBoring As New BoringHelpers.Boring(False)
             P3.Borings(DS.BoringIndex).CopyTo(tempBoring, False, False)
             Dim tempSoils As New List(Of Soil)
             For Each s As Soil In P3.Soils

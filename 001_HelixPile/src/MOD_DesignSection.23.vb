@@ -111,7 +111,7 @@ Partial Module MOD_DesignSection
 
             x.WriteStartElement("WaterData")
             x.WriteAttributeString("ID", "ALL")
-            WaterToXML(x, Water, "General")
+            MODwater.WaterToXML(x, Water, "General")
             x.WriteEndElement() '"WaterData"
         End Sub
         Sub ReadAllWaterDataFromXML(ByRef XL As System.Xml.XmlNode, ByRef W As GroundWater, ByRef DS As DesignSection, ByRef WL As List(Of GroundWaterStageData))
@@ -120,7 +120,7 @@ Partial Module MOD_DesignSection
                     Case "Number" 'Is 3D
                         Dim UBound As Integer = XN.InnerText
                     Case "Water" 'AND If it is not a 3D object the ID=1
-                        WaterFromXML(XN, W, DS, WL)
+                        MODwater.WaterFromXML(XN, W, DS, WL)
                     Case Else
                 End Select
             Next
@@ -220,7 +220,7 @@ Partial Module MOD_DesignSection
                         UBound = XN.InnerText
                     Case "Surcharge"
                         Dim id As Integer = XN.Attributes("ID").InnerText
-                        Dim MySurcharge As New Surcharge
+                        Dim MySurcharge As New MOD_Surcharges.Surcharge
                         MySurcharge.ReadFromXML(XN)
                         Surcharges.Add(MySurcharge)
                     Case Else
@@ -306,7 +306,7 @@ Partial Module MOD_DesignSection
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "Footing", "GENNAME" 'a footing object
-                        Dim myFooting As New Footing(False)
+                        Dim myFooting As New MOD_Footings.Footing(False)
                         myFooting.ReadXML(XN)
                         Footings.Add(myFooting)
 
@@ -324,7 +324,7 @@ Partial Module MOD_DesignSection
             x.WriteAttributeString("ID", UBound)
             x.WriteElementString("Number", UBound)
             For I = 0 To UBound
-                StageToXML(x, Stages(I), I)
+                ModMain.StageToXML(x, Stages(I), I)
             Next I
             x.WriteEndElement() '"Stages"
         End Sub
@@ -341,8 +341,8 @@ Partial Module MOD_DesignSection
                         ReDim Stages(UBound)
                     Case "Stage"
                         Dim ID As Integer = XN.Attributes("ID").InnerText
-                        Stages(ID) = New Stage
-                        StageFromXML(XN, Stages(ID))
+                        Stages(ID) = New MOD_StageClass.Stage
+                        ModMain.StageFromXML(XN, Stages(ID))
                 End Select
             Next XN
         End Sub
@@ -353,16 +353,16 @@ Partial Module MOD_DesignSection
             Dim i1 As Integer
 
             x.WriteStartElement("SPTrecords")
-            If Project3D.SPT_Records Is Nothing Then
+            If MOD_3D_Project.Project3D.SPT_Records Is Nothing Then
             Else
-                UB = Project3D.SPT_Records.Count - 1
+                UB = MOD_3D_Project.Project3D.SPT_Records.Count - 1
             End If
             x.WriteAttributeString("ID", UB)
             x.WriteElementString("Number", UB)
 
             If UB >= 0 Then
                 For i1 = 0 To UB
-                    Project3D.SPT_Records(i1).WriteToXML(x, i1)
+                    MOD_3D_Project.Project3D.SPT_Records(i1).WriteToXML(x, i1)
                 Next i1
             End If
 
@@ -380,16 +380,16 @@ Partial Module MOD_DesignSection
 
             x.WriteStartElement("CPTrecords")
 
-            If Project3D.CPTlogs Is Nothing Then
+            If MOD_3D_Project.Project3D.CPTlogs Is Nothing Then
             Else
-                UB = Project3D.CPTlogs.Count - 1
+                UB = MOD_3D_Project.Project3D.CPTlogs.Count - 1
             End If
             x.WriteElementString("Number", UB)
 
 
             If UB >= 0 Then
                 For i1 = 0 To UB
-                    Project3D.CPTlogs(i1).WriteToXML(x, i1)
+                    MOD_3D_Project.Project3D.CPTlogs(i1).WriteToXML(x, i1)
                 Next i1
             End If
 
@@ -403,16 +403,16 @@ Partial Module MOD_DesignSection
             Dim i1 As Integer
 
             x.WriteStartElement("DCP_Records")
-            If Project3D.DCP_Records Is Nothing Then
+            If MOD_3D_Project.Project3D.DCP_Records Is Nothing Then
             Else
-                UB = Project3D.DCP_Records.Count - 1
+                UB = MOD_3D_Project.Project3D.DCP_Records.Count - 1
             End If
             x.WriteAttributeString("ID", UB)
             x.WriteElementString("Number", UB)
 
             If UB >= 0 Then
                 For i1 = 0 To UB
-                    Project3D.DCP_Records(i1).WriteToXML(x, i1)
+                    MOD_3D_Project.Project3D.DCP_Records(i1).WriteToXML(x, i1)
                 Next i1
             End If
 
@@ -427,15 +427,15 @@ Partial Module MOD_DesignSection
             Dim i1 As Integer
 
 
-            Project3D.SPT_Records.Clear()
+            MOD_3D_Project.Project3D.SPT_Records.Clear()
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "Number"
                         Dim UB As Integer = XN.InnerText
                     Case "SPT_Record"
                         i1 = XN.Attributes("ID").InnerText
-                        Project3D.SPT_Records.Add(New SPT_Record)
-                        Project3D.SPT_Records(i1).ReadFromXML(XN)
+                        MOD_3D_Project.Project3D.SPT_Records.Add(New SPT_Record)
+                        MOD_3D_Project.Project3D.SPT_Records(i1).ReadFromXML(XN)
                 End Select
             Next XN
         End Sub
@@ -446,13 +446,13 @@ Partial Module MOD_DesignSection
         Sub ReadAllCPTrecords(ByRef XL As System.Xml.XmlNode)
 
 
-            Project3D.CPTlogs.Clear()
+            MOD_3D_Project.Project3D.CPTlogs.Clear()
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "CPTlog"
-                        Project3D.CPTlogs.Add(New CptAnalysis.CptSounding(0))
-                        Dim UB As Integer = Project3D.CPTlogs.Count - 1
-                        Project3D.CPTlogs(UB).ReadFromXML(XN)
+                        MOD_3D_Project.Project3D.CPTlogs.Add(New CptAnalysis.CptSounding(0))
+                        Dim UB As Integer = MOD_3D_Project.Project3D.CPTlogs.Count - 1
+                        MOD_3D_Project.Project3D.CPTlogs(UB).ReadFromXML(XN)
                 End Select
             Next XN
         End Sub
@@ -461,13 +461,13 @@ Partial Module MOD_DesignSection
         ''' </summary>
         Sub ReadAllDCPrecords(ByRef XL As System.Xml.XmlNode)
 
-            Project3D.DCP_Records.Clear()
+            MOD_3D_Project.Project3D.DCP_Records.Clear()
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "DCP_Record"
                         Dim myDCP_Record As New DCP_Record
                         myDCP_Record.ReadFromXML(XN)
-                        Project3D.DCP_Records.Add(myDCP_Record)
+                        MOD_3D_Project.Project3D.DCP_Records.Add(myDCP_Record)
                     Case Else
                 End Select
             Next XN
@@ -482,16 +482,16 @@ Partial Module MOD_DesignSection
 
             x.WriteStartElement("LoadTestRecords")
 
-            If LoadTestRecords Is Nothing Then
+            If MOD_LoadTest.LoadTestRecords Is Nothing Then
             Else
-                UB = LoadTestRecords.GetUpperBound(0)
+                UB = MOD_LoadTest.LoadTestRecords.GetUpperBound(0)
             End If
             x.WriteAttributeString("ID", UB)
             x.WriteElementString("Number", UB)
 
             If UB >= 0 Then
                 For i1 = 0 To UB
-                    LoadTestRecords(i1).WriteToXML(x, i1)
+                    MOD_LoadTest.LoadTestRecords(i1).WriteToXML(x, i1)
                 Next i1
             End If
 
@@ -505,17 +505,17 @@ Partial Module MOD_DesignSection
         Sub ReadAllLoadTestRecords(ByRef XL As System.Xml.XmlNode)
             Dim i1 As Integer
 
-            LoadTestRecords = Nothing
+            MOD_LoadTest.LoadTestRecords = Nothing
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "Number"
                         Dim UB As Integer
                         UB = XN.InnerText
-                        ReDim LoadTestRecords(UB)
+                        ReDim MOD_LoadTest.LoadTestRecords(UB)
                     Case "LoadTestRecord"
                         i1 = XN.Attributes("ID").InnerText
-                        LoadTestRecords(i1) = New LoadTest
-                        LoadTestRecords(i1).ReadFromXML(XN)
+                        MOD_LoadTest.LoadTestRecords(i1) = New MOD_LoadTest.LoadTest
+                        MOD_LoadTest.LoadTestRecords(i1).ReadFromXML(XN)
                 End Select
             Next XN
         End Sub
@@ -528,16 +528,16 @@ Partial Module MOD_DesignSection
 
             x.WriteStartElement("LateralLoadTestRecords")
 
-            If LoadTestRecordsLat Is Nothing Then
+            If MOD_LoadTest.LoadTestRecordsLat Is Nothing Then
             Else
-                UB = LoadTestRecordsLat.GetUpperBound(0)
+                UB = MOD_LoadTest.LoadTestRecordsLat.GetUpperBound(0)
             End If
             x.WriteAttributeString("ID", UB)
             x.WriteElementString("Number", UB)
 
             If UB >= 0 Then
                 For i1 = 0 To UB
-                    LoadTestRecordsLat(i1).WriteToXML(x, i1)
+                    MOD_LoadTest.LoadTestRecordsLat(i1).WriteToXML(x, i1)
                 Next i1
             End If
 
@@ -550,17 +550,17 @@ Partial Module MOD_DesignSection
         Sub ReadAllLateralLoadTestRecords(ByRef XL As System.Xml.XmlNode)
             Dim i1 As Integer
 
-            LoadTestRecordsLat = Nothing
+            MOD_LoadTest.LoadTestRecordsLat = Nothing
             For Each XN As System.Xml.XmlNode In XL.ChildNodes
                 Select Case XN.LocalName
                     Case "Number"
                         Dim UB As Integer
                         UB = XN.InnerText
-                        ReDim LoadTestRecordsLat(UB)
+                        ReDim MOD_LoadTest.LoadTestRecordsLat(UB)
                     Case "LoadTestRecord"
                         i1 = XN.Attributes("ID").InnerText
-                        LoadTestRecordsLat(i1) = New LoadTest
-                        LoadTestRecordsLat(i1).ReadFromXML(XN)
+                        MOD_LoadTest.LoadTestRecordsLat(i1) = New MOD_LoadTest.LoadTest
+                        MOD_LoadTest.LoadTestRecordsLat(i1).ReadFromXML(XN)
                 End Select
             Next XN
         End Sub

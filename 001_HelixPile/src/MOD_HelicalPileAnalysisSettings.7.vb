@@ -133,7 +133,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             i += 1
             S(0, i) = "Manufacturer"
             Try
-                S(1, i) = HelicalAnchors(MyPile.Index).MAN
+                S(1, i) = ModMain.HelicalAnchors(MyPile.Index).MAN
             Catch ex As Exception
                 S(1, i) = " "
             End Try
@@ -141,7 +141,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             i += 1
             S(0, i) = "Helical pile"
             Try
-                S(1, i) = HelicalAnchors(MyPile.Index).Name
+                S(1, i) = ModMain.HelicalAnchors(MyPile.Index).Name
             Catch ex As Exception
                 S(1, i) = "Innapropriate section"
             End Try
@@ -152,11 +152,11 @@ Partial Module MOD_HelicalPileAnalysisSettings
             S(0, i) = "Pile diameter O.D."
             ' This read sits outside a Try, so an exception from an invalid index reaches the
             ' caller after i has already been advanced.
-            If HelicalAnchors(MyPile.Index).SectionType <> SectionTypes.Circular Then
+            If ModMain.HelicalAnchors(MyPile.Index).SectionType <> SectionTypes.Circular Then
                 S(0, i) = "Square size D"
             End If
             Try
-                S(1, i) = Math.Round(HelicalAnchors(MyPile.Index).Dp, Project3D.GeneralInfo.RoundDX) & " " & GeneralInfo.UnitD
+                S(1, i) = Math.Round(ModMain.HelicalAnchors(MyPile.Index).Dp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & " " & MOD_3D_Project.GeneralInfo.UnitD
             Catch ex As Exception
                 S(1, i) = "Innapropriate section"
             End Try
@@ -164,7 +164,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             i += 1
             S(0, i) = "Helical plates"
             Try
-                S(1, i) = HelicalAnchors(MyPile.Index).Return_HelixStringSummary
+                S(1, i) = ModMain.HelicalAnchors(MyPile.Index).Return_HelixStringSummary
             Catch ex As Exception
                 S(1, i) = " "
             End Try
@@ -173,45 +173,45 @@ Partial Module MOD_HelicalPileAnalysisSettings
             i += 1
             S(0, i) = "Pile steel Area As"
             Try
-                S(1, i) = Math.Round(HelicalAnchors(MyPile.Index).A, Project3D.GeneralInfo.RoundA) & " " & GeneralInfo.UnitA
+                S(1, i) = Math.Round(ModMain.HelicalAnchors(MyPile.Index).A, MOD_3D_Project.Project3D.GeneralInfo.RoundA) & " " & MOD_3D_Project.GeneralInfo.UnitA
             Catch ex As Exception
                 S(1, i) = "Innapropriate section"
             End Try
 
             ' The casing row joins three parts: outer size x wall thickness, then length L. The
             ' external and RC rows both report MyPile.Lexternal.
-            If HelicalAnchors(MyPile.Index).HasExternalPipe Then
+            If ModMain.HelicalAnchors(MyPile.Index).HasExternalPipe Then
                 i += 1
                 S(0, i) = "External casing"
-                S(1, i) = Math.Round(HelicalAnchors(MyPile.Index).ExternalPipe.Dp, Project3D.GeneralInfo.RoundDX) & " " & GeneralInfo.UnitD
+                S(1, i) = Math.Round(ModMain.HelicalAnchors(MyPile.Index).ExternalPipe.Dp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & " " & MOD_3D_Project.GeneralInfo.UnitD
 
-                S(1, i) = S(1, i) & " x " & Math.Round(HelicalAnchors(MyPile.Index).ExternalPipe.Tp, Project3D.GeneralInfo.RoundDX) & " " & GeneralInfo.UnitD
-                S(1, i) = S(1, i) & ", L= " & Math.Round(MyPile.Lexternal, 3) & GeneralInfo.UnitL
+                S(1, i) = S(1, i) & " x " & Math.Round(ModMain.HelicalAnchors(MyPile.Index).ExternalPipe.Tp, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & " " & MOD_3D_Project.GeneralInfo.UnitD
+                S(1, i) = S(1, i) & ", L= " & Math.Round(MyPile.Lexternal, 3) & MOD_3D_Project.GeneralInfo.UnitL
             End If
 
 
-            If HelicalAnchors(MyPile.Index).HasExternalRC Then
+            If ModMain.HelicalAnchors(MyPile.Index).HasExternalRC Then
                 i += 1
                 S(0, i) = "External RC"
-                S(1, i) = HelicalAnchors(MyPile.Index).RC.ReturnQuickDescribeShape()
-                S(1, i) = S(1, i) & ", L= " & Math.Round(MyPile.Lexternal, 3) & GeneralInfo.UnitL
+                S(1, i) = ModMain.HelicalAnchors(MyPile.Index).RC.ReturnQuickDescribeShape()
+                S(1, i) = S(1, i) & ", L= " & Math.Round(MyPile.Lexternal, 3) & MOD_3D_Project.GeneralInfo.UnitL
                 If MyPile.LrcONLY > 0 Then
-                    S(1, i) = S(1, i) & ", Loff= " & Math.Round(MyPile.LrcONLY, 3) & GeneralInfo.UnitL
+                    S(1, i) = S(1, i) & ", Loff= " & Math.Round(MyPile.LrcONLY, 3) & MOD_3D_Project.GeneralInfo.UnitL
                 End If
             End If
 
             i += 1
             S(0, i) = "Yield strength shaft"
             Try
-                S(1, i) = Math.Round(HelicalAnchors(MyPile.Index).Qshaft, Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                S(1, i) = Math.Round(ModMain.HelicalAnchors(MyPile.Index).Qshaft, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
             Catch ex As Exception
                 S(1, i) = "N/A"
             End Try
-            If HelicalAnchors(MyPile.Index).HasMechanicalConnection Then
+            If ModMain.HelicalAnchors(MyPile.Index).HasMechanicalConnection Then
                 i += 1
                 S(0, i) = "Mech. connection strength"
                 Try
-                    S(1, i) = Math.Round(HelicalAnchors(MyPile.Index).QyMechanical, Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                    S(1, i) = Math.Round(ModMain.HelicalAnchors(MyPile.Index).QyMechanical, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
                 Catch ex As Exception
                     S(1, i) = "N/A"
                 End Try
@@ -219,20 +219,20 @@ Partial Module MOD_HelicalPileAnalysisSettings
             i += 1
             S(0, i) = "Ultimate strength shaft"
             Try
-                S(1, i) = Math.Round(HelicalAnchors(MyPile.Index).QuT, Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitF
+                S(1, i) = Math.Round(ModMain.HelicalAnchors(MyPile.Index).QuT, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitF
             Catch ex As Exception
                 S(1, i) = "N/A"
             End Try
             If MyPile.ShaftIsGrouted Then
                 i += 1
                 S(0, i) = "Grout diameter"
-                S(1, i) = Math.Round(MyPile.ShaftGroutDiameter, Project3D.GeneralInfo.RoundDX) & " " & GeneralInfo.UnitD
+                S(1, i) = Math.Round(MyPile.ShaftGroutDiameter, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & " " & MOD_3D_Project.GeneralInfo.UnitD
                 ' Ec is listed only for grouted shafts, when settlement analysis is on and the
                 ' section is not PipeAndDriven.
-                If PerformSettlementAnalysis AndAlso HelicalAnchors(MyPile.Index).SectionType <> SectionTypes.PipeAndDriven Then
+                If PerformSettlementAnalysis AndAlso ModMain.HelicalAnchors(MyPile.Index).SectionType <> SectionTypes.PipeAndDriven Then
                     i += 1
                     S(0, i) = "Grout fill Ec"
-                    S(1, i) = Math.Round(HelicalAnchors(MyPile.Index).Ec, Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitE
+                    S(1, i) = Math.Round(ModMain.HelicalAnchors(MyPile.Index).Ec, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & " " & MOD_3D_Project.GeneralInfo.UnitE
                 End If
             End If
 
@@ -244,10 +244,10 @@ Partial Module MOD_HelicalPileAnalysisSettings
                 Select Case MyPile.ProtectionType
                     Case Is = Pile_ProtectionMethods.GalvanisingZinc
                         SectionDescribe = "Zinc coated"
-                        If GeneralInfo.UnitSystem = UnitTypes.imperial Then
-                            StrengthDescribe = Math.Round(MyPile.Tgalvanize, Project3D.GeneralInfo.RoundDX) & " mils"
+                        If MOD_3D_Project.GeneralInfo.UnitSystem = UnitTypes.imperial Then
+                            StrengthDescribe = Math.Round(MyPile.Tgalvanize, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & " mils"
                         Else
-                            StrengthDescribe = Math.Round(MyPile.Tgalvanize, Project3D.GeneralInfo.RoundDX) & " mm"
+                            StrengthDescribe = Math.Round(MyPile.Tgalvanize, MOD_3D_Project.Project3D.GeneralInfo.RoundDX) & " mm"
                         End If
                     Case Is = Pile_ProtectionMethods.PowderCoated
                         SectionDescribe = "Powder coated"
@@ -261,7 +261,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             StrengthDescribe = "N/A"
             S(0, i) = "Torque cap. (yield)"
             ' This read is not wrapped in a Try, unlike the other strength rows.
-            S(1, i) = Math.Round(HelicalAnchors(MyPile.Index).Ty, Project3D.GeneralInfo.RoundM) & " " & GeneralInfo.UnitM
+            S(1, i) = Math.Round(ModMain.HelicalAnchors(MyPile.Index).Ty, MOD_3D_Project.Project3D.GeneralInfo.RoundM) & " " & MOD_3D_Project.GeneralInfo.UnitM
 
 
         End Sub
@@ -368,7 +368,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
         End Function
         Function Return_PHI_g_AS2159_ULT(ByRef OptIsHighRedundancy As Boolean) As Double
             Dim rating As Double = RiskSettings.Return_AverageRiskRating_AS2159_Code()
-            Dim phi_gb As Double = PileRiskRating.PHI_gb_AS2159(rating, OptIsHighRedundancy)
+            Dim phi_gb As Double = MOD_RiskRatingClass.PileRiskRating.PHI_gb_AS2159(rating, OptIsHighRedundancy)
 
             Dim PHI_gt As Double = ReturnAS2159_PHI_tf(phi_gb)
             Dim ktes As Double = Return_KtestingAS2159(PercentTestedPiles)
@@ -460,7 +460,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             IgnoreGeorgiadisCorrect = False
             EstimatePropertiesFromSPTOrCPT = False
             IncludePdeltaEffects = False
-            Dim MyI As ProjectInfoHelper.ProjectInfo2 = GeneralInfo()
+            Dim MyI As ProjectInfoHelper.ProjectInfo2 = MOD_3D_Project.GeneralInfo()
             SetDefaultPY(MyI)
             SetDefaultPYmult()
         End Sub

@@ -86,8 +86,8 @@ Partial Module MOD_ImportDingo
             End If
 
             o.MyPile.Angle = 90
-            sb.Fy = Steel(0).Fb
-            sb.E = Steel(0).E
+            sb.Fy = ModMain.Steel(0).Fb
+            sb.E = ModMain.Steel(0).E
 
 
             Dim cSections As New List(Of Object)
@@ -170,7 +170,7 @@ Partial Module MOD_ImportDingo
                             cs.H = p.Dimension * 100
                             cs.Type = secType
                             cs.Sv = 15
-                            cs.Rv = Rebars(2)
+                            cs.Rv = MOD_Concrete.Rebars(2)
                             ' Any positive wall thickness turns the section into hollow type 7,
                             ' whatever shape was set. For example, H = 60 and a 0.1 m wall give
                             ' Dinside = 40.
@@ -198,7 +198,7 @@ Partial Module MOD_ImportDingo
                                     cs.RStop(0).N = 8
                                     cs.RStop(0).C = 10
 
-                                    cs.RStop(0).R = Rebars(8)
+                                    cs.RStop(0).R = MOD_Concrete.Rebars(8)
                                     cs.Type = secType
 
                                     If p.Material.ToLower.Contains("gewi thread bar") Then
@@ -213,7 +213,7 @@ Partial Module MOD_ImportDingo
                                         Dim sb1 As New SteelBeamXml.SteelBeamSection
                                         InterfaceAdditionalFunctions.CalculateSteelbeamPipe(sb1, 5, 2.5)
                                         sb1.Fy = 550
-                                        sb1.E = Steel(0).E
+                                        sb1.E = ModMain.Steel(0).E
                                         sb1.Name = "Gewi thread bar 50mm"
                                         sb1.Type = 5
                                         Dim psb1 As New PositionedSteelBeam
@@ -233,7 +233,7 @@ Partial Module MOD_ImportDingo
                                     cs.RStop(0).N = 8
                                     cs.RStop(0).C = 10
 
-                                    cs.RStop(0).R = Rebars(8)
+                                    cs.RStop(0).R = MOD_Concrete.Rebars(8)
                                     cs.Type = secType
 
                                 ' Rectangular: 4 bars top and 4 bottom at cover 10. For example,
@@ -247,13 +247,13 @@ Partial Module MOD_ImportDingo
                                     cs.RStop(0).N = 4
                                     cs.RStop(0).C = 10
 
-                                    cs.RStop(0).R = Rebars(8)
+                                    cs.RStop(0).R = MOD_Concrete.Rebars(8)
 
 
                                     cs.RSbot(0).N = 4
                                     cs.RSbot(0).C = 10
 
-                                    cs.RSbot(0).R = Rebars(8)
+                                    cs.RSbot(0).R = MOD_Concrete.Rebars(8)
                                     cs.Type = 0
                             End Select
 
@@ -273,8 +273,8 @@ Partial Module MOD_ImportDingo
                                         Dim hasConc As Boolean = False
                                         ' The loop does not stop at the first match, so with
                                         ' duplicate Fc values the last matching grade wins.
-                                        For i = 0 To Concrete.GetUpperBound(0)
-                                            If Concrete(i).Fc = fc Then
+                                        For i = 0 To ModMain.Concrete.GetUpperBound(0)
+                                            If ModMain.Concrete(i).Fc = fc Then
                                                 hasConc = True
                                                 cs.ConcMatIndex = i
                                             End If
@@ -285,20 +285,20 @@ Partial Module MOD_ImportDingo
                                         ' grade's other properties.
                                         If hasConc = False Then
                                             iCONC += 1
-                                            If iCONC > Concrete.GetUpperBound(0) Then
-                                                Dim jj As Integer = Concrete.GetUpperBound(0)
+                                            If iCONC > ModMain.Concrete.GetUpperBound(0) Then
+                                                Dim jj As Integer = ModMain.Concrete.GetUpperBound(0)
                                                 jj += 1
-                                                ReDim Preserve Concrete(jj)
-                                                Copy_Material(Concrete(jj - 1), Concrete(jj))
-                                                Concrete(jj).Name = p.ConcreteStrengthClass
+                                                ReDim Preserve ModMain.Concrete(jj)
+                                                Copy_Material(ModMain.Concrete(jj - 1), ModMain.Concrete(jj))
+                                                ModMain.Concrete(jj).Name = p.ConcreteStrengthClass
                                                 iCONC = jj
                                             End If
-                                            Concrete(iCONC).Name = "C" & fc
-                                            Concrete(iCONC).Fc = fc
+                                            ModMain.Concrete(iCONC).Name = "C" & fc
+                                            ModMain.Concrete(iCONC).Fc = fc
                                             ' New grades get E = 22000 * (fc / 10) ^ 0.3. For
                                             ' example, fc = 40 gives 22000 * 4 ^ 0.3 ≈ 33350, in
                                             ' the same units as Fc.
-                                            Concrete(iCONC).E = 22000 * ((Concrete(iCONC).Fc / 10) ^ 0.3)
+                                            ModMain.Concrete(iCONC).E = 22000 * ((ModMain.Concrete(iCONC).Fc / 10) ^ 0.3)
                                             cs.ConcMatIndex = iCONC
                                         End If
                                     Else
@@ -309,8 +309,8 @@ Partial Module MOD_ImportDingo
                                         If Double.TryParse(concreteVall, concreteVal) Then
                                             Dim hasConc As Boolean = False
 
-                                            For i = 0 To Concrete.GetUpperBound(0)
-                                                If Concrete(i).Fc = concreteVall Then
+                                            For i = 0 To ModMain.Concrete.GetUpperBound(0)
+                                                If ModMain.Concrete(i).Fc = concreteVall Then
                                                     hasConc = True
                                                     cs.ConcMatIndex = i
                                                 End If
@@ -319,18 +319,18 @@ Partial Module MOD_ImportDingo
                                             If hasConc = False Then
                                                 iCONC += 1
 
-                                                If iCONC > Concrete.GetUpperBound(0) Then
-                                                    Dim jj As Integer = Concrete.GetUpperBound(0)
+                                                If iCONC > ModMain.Concrete.GetUpperBound(0) Then
+                                                    Dim jj As Integer = ModMain.Concrete.GetUpperBound(0)
                                                     jj += 1
-                                                    ReDim Preserve Concrete(jj)
-                                                    Copy_Material(Concrete(jj - 1), Concrete(jj))
-                                                    Concrete(jj).Name = p.ConcreteStrengthClass
+                                                    ReDim Preserve ModMain.Concrete(jj)
+                                                    Copy_Material(ModMain.Concrete(jj - 1), ModMain.Concrete(jj))
+                                                    ModMain.Concrete(jj).Name = p.ConcreteStrengthClass
                                                     iCONC = jj
                                                 End If
 
-                                                Concrete(iCONC).Name = "C" & concreteVall
-                                                Concrete(iCONC).Fc = concreteVall
-                                                Concrete(iCONC).E = 22000 * ((Concrete(iCONC).Fc / 10) ^ 0.3)
+                                                ModMain.Concrete(iCONC).Name = "C" & concreteVall
+                                                ModMain.Concrete(iCONC).Fc = concreteVall
+                                                ModMain.Concrete(iCONC).E = 22000 * ((ModMain.Concrete(iCONC).Fc / 10) ^ 0.3)
                                                 cs.ConcMatIndex = iCONC
                                             End If
                                         End If
@@ -354,8 +354,8 @@ Partial Module MOD_ImportDingo
                                     Dim hasConc = False
 
 
-                                    For i = 0 To Concrete.GetUpperBound(0)
-                                        If Concrete(i).Fc = fc Then
+                                    For i = 0 To ModMain.Concrete.GetUpperBound(0)
+                                        If ModMain.Concrete(i).Fc = fc Then
                                             hasConc = True
                                             cs.ConcMatIndex = i
                                         End If
@@ -363,17 +363,17 @@ Partial Module MOD_ImportDingo
 
                                     If hasConc = False Then
                                         iCONC += 1
-                                        If iCONC > Concrete.GetUpperBound(0) Then
-                                            Dim j As Integer = Concrete.GetUpperBound(0)
+                                        If iCONC > ModMain.Concrete.GetUpperBound(0) Then
+                                            Dim j As Integer = ModMain.Concrete.GetUpperBound(0)
                                             j += 1
-                                            ReDim Preserve Concrete(j)
-                                            Copy_Material(Concrete(j - 1), Concrete(j))
-                                            Concrete(j).Name = p.ConcreteStrengthClass
+                                            ReDim Preserve ModMain.Concrete(j)
+                                            Copy_Material(ModMain.Concrete(j - 1), ModMain.Concrete(j))
+                                            ModMain.Concrete(j).Name = p.ConcreteStrengthClass
                                             iCONC = j
                                         End If
-                                        Concrete(iCONC).Name = "C" & fc
-                                        Concrete(iCONC).Fc = fc
-                                        Concrete(iCONC).E = 22000 * ((Concrete(iCONC).Fc / 10) ^ 0.3)
+                                        ModMain.Concrete(iCONC).Name = "C" & fc
+                                        ModMain.Concrete(iCONC).Fc = fc
+                                        ModMain.Concrete(iCONC).E = 22000 * ((ModMain.Concrete(iCONC).Fc / 10) ^ 0.3)
                                         cs.ConcMatIndex = iCONC
                                     End If
                                 End If
@@ -397,8 +397,8 @@ Partial Module MOD_ImportDingo
                     For il = 1 To nLayers
                         Dim cstp As New ConcreteSection(0)
                         Dim baseSec As New SteelBeamXml.SteelBeamSection
-                        baseSec.Fy = Steel(0).Fb
-                        baseSec.E = Steel(0).E
+                        baseSec.Fy = ModMain.Steel(0).Fb
+                        baseSec.E = ModMain.Steel(0).E
                         Dim sectionDia As Double = 24 + (il - 1) * 2.5
                         Dim sectionThickness As Double = 2.5
                         baseSec.Name = "CHS" & Math.Round(sectionDia, 1) & "x" & Math.Round(sectionThickness, 1)

@@ -16,10 +16,10 @@ Partial Module MOD_ImportFHWAdatabase
 
             ' Create steel beam object with default steel properties
             Dim steelBeam As New SteelBeamXml.SteelBeamSection()
-            steelBeam.Fy = Steel(0).Fb  ' Default steel yield strength
+            steelBeam.Fy = ModMain.Steel(0).Fb  ' Default steel yield strength
             ' The modulus is capped at 200100 both here and when it is taken from the data, so the
             ' beam never exceeds that value.
-            steelBeam.E = Math.Min(Steel(0).E, 200100)  ' Default steel modulus
+            steelBeam.E = Math.Min(ModMain.Steel(0).E, 200100)  ' Default steel modulus
             steelBeam.Type = 1  ' Pipe type
 
             ' Set default pipe properties (can be updated from FHWA data if available)
@@ -204,9 +204,9 @@ Partial Module MOD_ImportFHWAdatabase
             ' Set default reinforcing
             section.RStop(0).N = 8
             section.RStop(0).C = 9
-            section.RStop(0).R = Rebars(8)
+            section.RStop(0).R = MOD_Concrete.Rebars(8)
             section.Sv = 15
-            section.Rv = Rebars(2)
+            section.Rv = MOD_Concrete.Rebars(2)
 
 
             ' Set material properties
@@ -414,7 +414,7 @@ Partial Module MOD_ImportFHWAdatabase
             section.RStop(0).N = 0
             section.RSbot(0).N = 0
             section.Sv = 0
-            section.Rv = Rebars(0)
+            section.Rv = MOD_Concrete.Rebars(0)
 
             '------- Timber properties
             section.A = (diameter ^ 2) * Math.PI / 4
@@ -440,25 +440,25 @@ Partial Module MOD_ImportFHWAdatabase
         Try
             ' Set basic timber material properties for FHWA timber piles
             ' Using standard timber design values
-            Timber(concIndex).Name = "Timber-DF"  ' Douglas Fir as default (most common for FHWA piles)
+            ModMain.Timber(concIndex).Name = "Timber-DF"  ' Douglas Fir as default (most common for FHWA piles)
 
             ' Set compression strength (parallel to grain) - typical for Douglas Fir
-            Timber(concIndex).Fc = 23  ' 23 MPa typical for Douglas Fir
-            Timber(concIndex).Fb = 35  ' Bending strength estimate
-            Timber(concIndex).Fv = 2.6  ' Shear strength estimate
-            Timber(concIndex).E = 12000  ' Modulus of elasticity - 12 GPa for Douglas Fir
+            ModMain.Timber(concIndex).Fc = 23  ' 23 MPa typical for Douglas Fir
+            ModMain.Timber(concIndex).Fb = 35  ' Bending strength estimate
+            ModMain.Timber(concIndex).Fv = 2.6  ' Shear strength estimate
+            ModMain.Timber(concIndex).E = 12000  ' Modulus of elasticity - 12 GPa for Douglas Fir
 
             ' Timber tension resistance (may be an array - set first element)
-            If Timber(concIndex).Ft IsNot Nothing Then
+            If ModMain.Timber(concIndex).Ft IsNot Nothing Then
                 ' Ft is only written when the array exists; otherwise the tension value keeps
                 ' whatever it already held.
-                Timber(concIndex).Ft(0) = 40  ' Tension strength
+                ModMain.Timber(concIndex).Ft(0) = 40  ' Tension strength
             End If
 
-            Timber(concIndex).FcTP = 100  ' Compression perpendicular to grain
-            Timber(concIndex).v = 0.35    ' Poisson's ratio for timber
-            Timber(concIndex).g = 5.5     ' Unit weight kN/m³
-            Timber(concIndex).eru = 0.01  ' Ultimate strain
+            ModMain.Timber(concIndex).FcTP = 100  ' Compression perpendicular to grain
+            ModMain.Timber(concIndex).v = 0.35    ' Poisson's ratio for timber
+            ModMain.Timber(concIndex).g = 5.5     ' Unit weight kN/m³
+            ModMain.Timber(concIndex).eru = 0.01  ' Ultimate strain
 
             ' Try to get timber properties from FHWA data if available
             If foundation.SectionProperties IsNot Nothing Then
@@ -472,7 +472,7 @@ Partial Module MOD_ImportFHWAdatabase
                     ' Only a positive converted value replaces the default Fc, and Fb and Fv are
                     ' then derived from it below.
                     If strength.HasValue AndAlso strength.Value > 0 Then
-                        Timber(concIndex).Fc = strength.Value
+                        ModMain.Timber(concIndex).Fc = strength.Value
                     End If
                 End If
 
@@ -483,7 +483,7 @@ Partial Module MOD_ImportFHWAdatabase
                     "tbl_DescriptionTimber", "dbl_Modulus")
 
                     If modulus.HasValue AndAlso modulus.Value > 0 Then
-                        Timber(concIndex).E = modulus.Value
+                        ModMain.Timber(concIndex).E = modulus.Value
                     End If
                 End If
 
@@ -494,19 +494,19 @@ Partial Module MOD_ImportFHWAdatabase
                     "tbl_DescriptionTimber", "dbl_UnitWeight")
 
                     If unitWeight.HasValue AndAlso unitWeight.Value > 0 Then
-                        Timber(concIndex).g = unitWeight.Value
+                        ModMain.Timber(concIndex).g = unitWeight.Value
                         Console.WriteLine($"Converted timber unit weight: {foundation.SectionProperties("UnitWeight")} → {unitWeight.Value} kN/m³")
                     End If
                 End If
             End If
 
             ' Update bending and shear properties based on compression strength
-            Timber(concIndex).Fb = Timber(concIndex).Fc  ' Bending typically similar to compression for timber
+            ModMain.Timber(concIndex).Fb = ModMain.Timber(concIndex).Fc  ' Bending typically similar to compression for timber
             ' Fb and Fv are recomputed from the final Fc, so the 35 and 2.6 set above never
             ' survive. With the default Fc of 23, Fb becomes 23 and Fv becomes 5.75.
-            Timber(concIndex).Fv = 0.25 * Timber(concIndex).Fb  ' Shear typically ~25% of bending
+            ModMain.Timber(concIndex).Fv = 0.25 * ModMain.Timber(concIndex).Fb  ' Shear typically ~25% of bending
 
-            Console.WriteLine($"Final timber material properties: fc={Timber(concIndex).Fc / 1000} MPa, E={Timber(concIndex).E / 1000000} GPa, γ={Timber(concIndex).g} kN/m³")
+            Console.WriteLine($"Final timber material properties: fc={ModMain.Timber(concIndex).Fc / 1000} MPa, E={ModMain.Timber(concIndex).E / 1000000} GPa, γ={ModMain.Timber(concIndex).g} kN/m³")
 
         Catch ex As Exception
             ' An exception here leaves the material partly updated, and the caller gets no signal.
@@ -672,10 +672,10 @@ Partial Module MOD_ImportFHWAdatabase
 
             ' Create steel beam object with default steel properties
             Dim steelBeam As New SteelBeamXml.SteelBeamSection()
-            steelBeam.Fy = Steel(0).Fb  ' Default steel yield strength
+            steelBeam.Fy = ModMain.Steel(0).Fb  ' Default steel yield strength
             ' Unlike the steel pipe path, no 200100 cap is applied to the modulus here, neither to
             ' the default nor to the data value.
-            steelBeam.E = Steel(0).E    ' Default steel modulus
+            steelBeam.E = ModMain.Steel(0).E    ' Default steel modulus
             steelBeam.Type = 1          ' Pipe section type (for pipes)
 
             ' Try to get steel properties from FHWA data

@@ -11,10 +11,10 @@ Partial Module MOD_ImportFHWAdatabase
             Dim monotubeStrength As Double = 30.0 ' Typical monotube concrete strength in MPa
 
             ' Check if a suitable concrete material already exists
-            For i As Integer = 0 To Concrete.GetUpperBound(0)
+            For i As Integer = 0 To ModMain.Concrete.GetUpperBound(0)
                 ' Any entry within 1 MPa of the target is reused whatever its name, so a 29.5 MPa
                 ' material is returned as it stands and none of its other properties are changed.
-                If Math.Abs(Concrete(i).Fc - monotubeStrength) < 1.0 Then
+                If Math.Abs(ModMain.Concrete(i).Fc - monotubeStrength) < 1.0 Then
                     Return i ' Use existing material
                 End If
             Next
@@ -23,22 +23,22 @@ Partial Module MOD_ImportFHWAdatabase
             iConc += 1
             ' The new slot is first filled with a copy of the previous last entry, so any field
             ' not set below takes that entry's value. iConc is then moved to the new last index.
-            If iConc > Concrete.GetUpperBound(0) Then
-                ReDim Preserve Concrete(Concrete.GetUpperBound(0) + 1)
-                Copy_Material(Concrete(Concrete.GetUpperBound(0) - 1), Concrete(Concrete.GetUpperBound(0)))
-                iConc = Concrete.GetUpperBound(0)
+            If iConc > ModMain.Concrete.GetUpperBound(0) Then
+                ReDim Preserve ModMain.Concrete(ModMain.Concrete.GetUpperBound(0) + 1)
+                Copy_Material(ModMain.Concrete(ModMain.Concrete.GetUpperBound(0) - 1), ModMain.Concrete(ModMain.Concrete.GetUpperBound(0)))
+                iConc = ModMain.Concrete.GetUpperBound(0)
             End If
 
-            Concrete(iConc).Name = $"MT-C{monotubeStrength:F0}"
-            Concrete(iConc).Fc = monotubeStrength
+            ModMain.Concrete(iConc).Name = $"MT-C{monotubeStrength:F0}"
+            ModMain.Concrete(iConc).Fc = monotubeStrength
             ' The modulus follows 4700·√fc, so 30 MPa gives about 25,743 MPa.
-            Concrete(iConc).E = 4700.0 * Math.Sqrt(monotubeStrength)
-            Concrete(iConc).FcTP = 10.0 ' Surface strength for monotube
-            Concrete(iConc).g = 24.0
-            Concrete(iConc).v = 0.2
-            Concrete(iConc).eru = 0.003
+            ModMain.Concrete(iConc).E = 4700.0 * Math.Sqrt(monotubeStrength)
+            ModMain.Concrete(iConc).FcTP = 10.0 ' Surface strength for monotube
+            ModMain.Concrete(iConc).g = 24.0
+            ModMain.Concrete(iConc).v = 0.2
+            ModMain.Concrete(iConc).eru = 0.003
 
-            Console.WriteLine($"Created monotube concrete material: {Concrete(iConc).Name} with fc = {monotubeStrength} MPa, E = {Concrete(iConc).E} MPa")
+            Console.WriteLine($"Created monotube concrete material: {ModMain.Concrete(iConc).Name} with fc = {monotubeStrength} MPa, E = {ModMain.Concrete(iConc).E} MPa")
             Return iConc
 
         Catch ex As Exception
@@ -130,15 +130,15 @@ Partial Module MOD_ImportFHWAdatabase
             ' Reinforcement configuration for square sections
             myConc.RStop(0).N = 4 ' 4 corner bars for square section
             myConc.RStop(0).C = 7.5 ' 7.5 cm cover
-            myConc.RStop(0).R = Rebars(8)
+            myConc.RStop(0).R = MOD_Concrete.Rebars(8)
 
             myConc.RSbot(0).N = 4 ' Same as top
             myConc.RSbot(0).C = 7.5
-            myConc.RSbot(0).R = Rebars(8)
+            myConc.RSbot(0).R = MOD_Concrete.Rebars(8)
 
             ' Add transverse reinforcement (spirals/ties)
             myConc.Sv = 20 ' 20 cm spacing
-            myConc.Rv = Rebars(2) ' Spiral bars
+            myConc.Rv = MOD_Concrete.Rebars(2) ' Spiral bars
 
             ' The material is set before the rebar data is read. This call may advance iConc.
             myConc.ConcMatIndex = SetFHWAPolyconcreteMarerialFixed(foundation, iConc)
@@ -200,25 +200,25 @@ Partial Module MOD_ImportFHWAdatabase
             End If
 
             ' Check if existing polyconcrete material exists
-            For i As Integer = 0 To Concrete.GetUpperBound(0)
+            For i As Integer = 0 To ModMain.Concrete.GetUpperBound(0)
                 ' A match within 1 MPa is returned at once. The record's modulus is then never
                 ' applied to that existing entry.
-                If Math.Abs(Concrete(i).Fc - targetStrength) < 1.0 Then
+                If Math.Abs(ModMain.Concrete(i).Fc - targetStrength) < 1.0 Then
                     Return i
                 End If
             Next
 
             ' Create new polyconcrete material
             iConc += 1
-            If iConc > Concrete.GetUpperBound(0) Then
-                ReDim Preserve Concrete(Concrete.GetUpperBound(0) + 1)
-                Copy_Material(Concrete(Concrete.GetUpperBound(0) - 1), Concrete(Concrete.GetUpperBound(0)))
-                iConc = Concrete.GetUpperBound(0)
+            If iConc > ModMain.Concrete.GetUpperBound(0) Then
+                ReDim Preserve ModMain.Concrete(ModMain.Concrete.GetUpperBound(0) + 1)
+                Copy_Material(ModMain.Concrete(ModMain.Concrete.GetUpperBound(0) - 1), ModMain.Concrete(ModMain.Concrete.GetUpperBound(0)))
+                iConc = ModMain.Concrete.GetUpperBound(0)
             End If
 
             ' Set polyconcrete properties
-            Concrete(iConc).Name = $"PC{targetStrength:F0}"
-            Concrete(iConc).Fc = targetStrength
+            ModMain.Concrete(iConc).Name = $"PC{targetStrength:F0}"
+            ModMain.Concrete(iConc).Fc = targetStrength
 
             ' Try to get modulus from section properties
             If foundation.SectionProperties IsNot Nothing AndAlso foundation.SectionProperties.ContainsKey("ConcreteModulus") Then
@@ -226,12 +226,12 @@ Partial Module MOD_ImportFHWAdatabase
                 ' gives about 24,870 MPa.
                 Dim modulusValue = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(CDbl(foundation.SectionProperties("ConcreteModulus")), "tbl_DescriptionPolyconcrete", "dbl_ConcreteModulus")
                 If modulusValue.HasValue AndAlso modulusValue.Value > 0 Then
-                    Concrete(iConc).E = modulusValue.Value
+                    ModMain.Concrete(iConc).E = modulusValue.Value
                 Else
-                    Concrete(iConc).E = 4700.0 * Math.Sqrt(targetStrength)
+                    ModMain.Concrete(iConc).E = 4700.0 * Math.Sqrt(targetStrength)
                 End If
             Else
-                Concrete(iConc).E = 4700.0 * Math.Sqrt(targetStrength)
+                ModMain.Concrete(iConc).E = 4700.0 * Math.Sqrt(targetStrength)
             End If
 
             ' Handle prestress pressure if available
@@ -243,10 +243,10 @@ Partial Module MOD_ImportFHWAdatabase
                 End If
             End If
 
-            Concrete(iConc).FcTP = 10.0 ' Surface strength for polyconcrete
-            Concrete(iConc).g = 24.0    ' kN/m3
-            Concrete(iConc).v = 0.2     ' Poisson's ratio
-            Concrete(iConc).eru = 0.003 ' Ultimate strain
+            ModMain.Concrete(iConc).FcTP = 10.0 ' Surface strength for polyconcrete
+            ModMain.Concrete(iConc).g = 24.0    ' kN/m3
+            ModMain.Concrete(iConc).v = 0.2     ' Poisson's ratio
+            ModMain.Concrete(iConc).eru = 0.003 ' Ultimate strain
 
             Return iConc
 
@@ -329,11 +329,11 @@ Partial Module MOD_ImportFHWAdatabase
             ' Reinforcement configuration for pipe pile
             myConc.RStop(0).N = 8 ' 8 bars
             myConc.RStop(0).C = 9 ' 9 cm cover
-            myConc.RStop(0).R = Rebars(8)
+            myConc.RStop(0).R = MOD_Concrete.Rebars(8)
 
             ' Add transverse reinforcement (spirals/ties)
             myConc.Sv = 15 ' 15 cm spacing
-            myConc.Rv = Rebars(2) ' Spiral bars
+            myConc.Rv = MOD_Concrete.Rebars(2) ' Spiral bars
 
             myConc.ConcMatIndex = SetFHWAConcreteMaterialFixed(foundation, iConc)
 
@@ -412,8 +412,8 @@ Partial Module MOD_ImportFHWAdatabase
             For i As Integer = 1 To numberOfSections
                 Dim myConc As New ConcreteSection(0)
                 Dim mySteel As SteelBeamXml.SteelBeamSection = Nothing
-                mySteel.Fy = Steel(0).Fb
-                mySteel.E = Steel(0).E
+                mySteel.Fy = ModMain.Steel(0).Fb
+                mySteel.E = ModMain.Steel(0).E
 
                 ' Step the diameter by 2.5 cm for each subsequent section
                 Dim sectionDiameter As Double = fhwaDiameterTop + (i - 1) * 2.5
@@ -468,8 +468,8 @@ Partial Module MOD_ImportFHWAdatabase
                 myConc.RStop(0).N = Math.Max(4, myConc.RStop(0).N \ 2)
                 myConc.RStop(0).C = 0.05
                 ' Check for large bar size
-                If Rebars.Length > 6 Then
-                    myConc.RStop(0).R = Rebars(6) ' Larger bar size
+                If MOD_Concrete.Rebars.Length > 6 Then
+                    myConc.RStop(0).R = MOD_Concrete.Rebars(6) ' Larger bar size
                 End If
 
                 Console.WriteLine($"Created auger cast section: {myConc.Name}")
@@ -490,30 +490,30 @@ Partial Module MOD_ImportFHWAdatabase
     Private Function SetTimberMaterialProperties(ByRef iConc As Integer) As Integer
         Try
             ' Check if timber material already exists
-            For i As Integer = 0 To Timber.GetUpperBound(0)
-                If Timber(i).Name.ToLower().Contains("timber") OrElse
-               Timber(i).Name.ToLower().Contains("wood") Then
+            For i As Integer = 0 To ModMain.Timber.GetUpperBound(0)
+                If ModMain.Timber(i).Name.ToLower().Contains("timber") OrElse
+               ModMain.Timber(i).Name.ToLower().Contains("wood") Then
                     Return i
                 End If
             Next
 
             ' Create new timber material
             iConc += 1
-            If iConc > Timber.GetUpperBound(0) Then
-                ReDim Preserve Timber(Timber.GetUpperBound(0) + 1)
-                Copy_Material(Timber(Timber.GetUpperBound(0) - 1), Timber(Timber.GetUpperBound(0)))
-                iConc = Timber.GetUpperBound(0)
+            If iConc > ModMain.Timber.GetUpperBound(0) Then
+                ReDim Preserve ModMain.Timber(ModMain.Timber.GetUpperBound(0) + 1)
+                Copy_Material(ModMain.Timber(ModMain.Timber.GetUpperBound(0) - 1), ModMain.Timber(ModMain.Timber.GetUpperBound(0)))
+                iConc = ModMain.Timber.GetUpperBound(0)
             End If
 
             ' Set timber properties (Douglas Fir - Larch typical values)
-            Timber(iConc).Name = "Timber-DF"
-            Timber(iConc).Fc = 22.9       ' MPa - Compression parallel
-            Timber(iConc).Fb = 35.0       ' MPa - Bending
-            Timber(iConc).Fv = 2.6        ' MPa - Shear parallel
-            Timber(iConc).E = 10350.0     ' MPa - Modulus of elasticity
-            Timber(iConc).FcTP = 10.0
-            Timber(iConc).v = 0.35        ' Poisson's ratio
-            Timber(iConc).g = 5.5
+            ModMain.Timber(iConc).Name = "Timber-DF"
+            ModMain.Timber(iConc).Fc = 22.9       ' MPa - Compression parallel
+            ModMain.Timber(iConc).Fb = 35.0       ' MPa - Bending
+            ModMain.Timber(iConc).Fv = 2.6        ' MPa - Shear parallel
+            ModMain.Timber(iConc).E = 10350.0     ' MPa - Modulus of elasticity
+            ModMain.Timber(iConc).FcTP = 10.0
+            ModMain.Timber(iConc).v = 0.35        ' Poisson's ratio
+            ModMain.Timber(iConc).g = 5.5
 
             Return iConc
 

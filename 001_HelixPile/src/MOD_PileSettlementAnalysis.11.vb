@@ -70,7 +70,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim NHid As Integer
 
             Dim WaterSurfaceAtPile_z As Double
-            WaterSurfaceAtPile_z = Y_SurfaceGeneral(MyN, HP.X, DS)
+            WaterSurfaceAtPile_z = ModMain.Y_SurfaceGeneral(MyN, HP.X, DS)
 
             'DET_PURE SOIL LATERAL STRESS NEAR GL.
             '******************************************************
@@ -83,7 +83,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' kept.
                 tw = MODwater.Water_EL(MyN, STRP.X(i), DS, NHid)
                 Dim uWater As Double = MODwater.Water_UatXYZ(MyN, DS, STRP.X(i), STRP.Z(i), 0, DS.ProjectInfo)
-                SVEatTop = SVE(MyN, STRP.X(i), STRP.Z(i), tw, uWater, MyB, False, MyU, MySoils, DS, True, False, MOD_SoilCodes.SoilCodes(0), False, P3)
+                SVEatTop = ModMain.SVE(MyN, STRP.X(i), STRP.Z(i), tw, uWater, MyB, False, MyU, MySoils, DS, True, False, MOD_SoilCodes.SoilCodes(0), False, P3)
             End If
 
             ' Any exception ends the loop quietly. Points after the failing one keep the cleared
@@ -113,16 +113,16 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
 
                     'PERFORMS MAIN TASKS HERE****************************
-                    STRP.SVeff(i) = SVE(MyN, STRP.X(i), STRP.Z(i), tw, tempU, MyB, True, MyU, MySoils, DS, True, False, MOD_SoilCodes.SoilCodes(0), False, P3) - SVEatTop
+                    STRP.SVeff(i) = ModMain.SVE(MyN, STRP.X(i), STRP.Z(i), tw, tempU, MyB, True, MyU, MySoils, DS, True, False, MOD_SoilCodes.SoilCodes(0), False, P3) - SVEatTop
                     ' Total stress is effective stress plus pore pressure, for example 70 + 30 =
                     ' 100.
                     STRP.SVtot(i) = STRP.SVeff(i) + tempU
 
                     'PERFORMS MAIN TASKS HERE****************************
-                    STRP.SL(i) = SoilAt_XYZ(MyN, STRP.X(i), STRP.Z(i), DS, MyB, MySoils, tempUserCode, False, False, UseSlopeCodeB, False, P3)
+                    STRP.SL(i) = ModMain.SoilAt_XYZ(MyN, STRP.X(i), STRP.Z(i), DS, MyB, MySoils, tempUserCode, False, False, UseSlopeCodeB, False, P3)
                     ' A negative index means no layer was found at this point, and OCR then
                     ' defaults to 1.
-                    Dim bi As Integer = LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), DS.Stages(MyN), MyB, DS, False)
+                    Dim bi As Integer = ModMain.LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), DS.Stages(MyN), MyB, DS, False)
                     If bi >= 0 Then
                         STRP.OCR(i) = MyB.OCR(bi)
                     Else
@@ -154,9 +154,9 @@ Partial Module MOD_PileSettlementAnalysis
             If HP.IsHelical = True Then
                 Fstatic_Geometry = 0
             Else
-                Select Case NonHelicalSections(NHsectionID).SectionType
+                Select Case ModMain.NonHelicalSections(NHsectionID).SectionType
                     Case 3 'H pile section
-                        If NonHelicalSections(NHsectionID).getSteelBeamType() = 0 Then
+                        If ModMain.NonHelicalSections(NHsectionID).getSteelBeamType() = 0 Then
                             Fstatic_Geometry = 5
                         Else
                             Fstatic_Geometry = 0
@@ -170,7 +170,7 @@ Partial Module MOD_PileSettlementAnalysis
                     Case 4 'CYL pile
                         Fstatic_Geometry = 1
                     Case Else
-                        If NonHelicalSections(NHsectionID).getExternalMaterial() = 1 Then
+                        If ModMain.NonHelicalSections(NHsectionID).getExternalMaterial() = 1 Then
                             Fstatic_Geometry = 2  'concrete fillec pipe
                         Else
                             Fstatic_Geometry = 0
@@ -230,11 +230,11 @@ Partial Module MOD_PileSettlementAnalysis
                     'set the rock type sides if it is a drilled pile 
                     If STRP.SL(i).SoilType = 5 Then 'rock
                         Dim IsRockType As Boolean
-                        If NonHelicalSections(HP.Li(PileIndex).NonHelicalIndex).getExternalMaterial() = 0 Then   'have a drilled shaft steel casing 
+                        If ModMain.NonHelicalSections(HP.Li(PileIndex).NonHelicalIndex).getExternalMaterial() = 0 Then   'have a drilled shaft steel casing 
                             IsRockType = False
-                        ElseIf NonHelicalSections(HP.Li(PileIndex).NonHelicalIndex).getExternalMaterial() = 2 Then   'have a drilled shaft steel, any other material
+                        ElseIf ModMain.NonHelicalSections(HP.Li(PileIndex).NonHelicalIndex).getExternalMaterial() = 2 Then   'have a drilled shaft steel, any other material
                             IsRockType = False
-                        ElseIf NonHelicalSections(HP.Li(PileIndex).NonHelicalIndex).getExternalMaterial() = 1 Then   'have a steel pile with a concrete filler
+                        ElseIf ModMain.NonHelicalSections(HP.Li(PileIndex).NonHelicalIndex).getExternalMaterial() = 1 Then   'have a steel pile with a concrete filler
                             IsRockType = True
                         End If
 
@@ -255,7 +255,7 @@ Partial Module MOD_PileSettlementAnalysis
                                     Dim DP As New MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS
 
                                     Dim RockQu As Double = STRP.SL(i).RockQu
-                                    Dim FSnSide As Double = DP.FHWA_Rock_Fsn(RockQu, HA.DrilledPile_Cfactor_Rock, Project3D.GeneralInfo, STRP.SL(i).RQD, STRP.SL(i).Rock_JointsOpen)
+                                    Dim FSnSide As Double = DP.FHWA_Rock_Fsn(RockQu, HA.DrilledPile_Cfactor_Rock, MOD_3D_Project.Project3D.GeneralInfo, STRP.SL(i).RQD, STRP.SL(i).Rock_JointsOpen)
                                     STRP.c(i) = FSnSide
                                     STRP.fr(i) = 0
 
@@ -268,17 +268,17 @@ Partial Module MOD_PileSettlementAnalysis
                                     ' Concrete(0) is the default strength. It is replaced by the
                                     ' section's own material when one is found, and any exception
                                     ' during the lookup keeps the default.
-                                    Dim concreteFc As Double = Concrete(0).Fc
+                                    Dim concreteFc As Double = ModMain.Concrete(0).Fc
                                     Try
-                                        Dim tempConcSection As SectionModule.ConcreteSection = NonHelicalSections(STRP.NHsectionID(i)).GetConcreteSection()
+                                        Dim tempConcSection As SectionModule.ConcreteSection = ModMain.NonHelicalSections(STRP.NHsectionID(i)).GetConcreteSection()
                                         If tempConcSection IsNot Nothing Then
-                                            concreteFc = Concrete(tempConcSection.ConcMatIndex).Fc
+                                            concreteFc = ModMain.Concrete(tempConcSection.ConcMatIndex).Fc
                                         Else
                                             'leave as default
                                         End If
                                     Catch ex As Exception
                                     End Try
-                                    Dim FSnSide As Double = DP.FHWA_1999_RockQside(STRP.SL(i).RQD, RockQu, concreteFc, STRP.SL(i).Rock_JointsOpen, Project3D.GeneralInfo)
+                                    Dim FSnSide As Double = DP.FHWA_1999_RockQside(STRP.SL(i).RQD, RockQu, concreteFc, STRP.SL(i).Rock_JointsOpen, MOD_3D_Project.Project3D.GeneralInfo)
                                     STRP.c(i) = FSnSide
                                     STRP.fr(i) = 0
 
@@ -289,7 +289,7 @@ Partial Module MOD_PileSettlementAnalysis
                                     STRP.fr(i) = 0
 
                                     'check Salman Eq.
-                                    Dim SalmanSide As Double = TXDOTpileCap.Fs_RockSalman2024FromQu(STRP.SL(i), STRP.SL(i).RQD, STRP.SL(i).REC, Project3D.GeneralInfo, STRP.MyXML(i),
+                                    Dim SalmanSide As Double = TXDOTpileCap.Fs_RockSalman2024FromQu(STRP.SL(i), STRP.SL(i).RQD, STRP.SL(i).REC, MOD_3D_Project.Project3D.GeneralInfo, STRP.MyXML(i),
                                                                                                HA.SalmanDontLimitTCPto2INCH)
                                     If SalmanSide >= 0 Then
                                         STRP.c(i) = SalmanSide
@@ -392,7 +392,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim Ltapered_B As Boolean
 
             Dim WaterSurfaceAtPile_z As Double
-            WaterSurfaceAtPile_z = Y_SurfaceGeneral(MyN, HP.X, DS)
+            WaterSurfaceAtPile_z = ModMain.Y_SurfaceGeneral(MyN, HP.X, DS)
 
             Dim tlayer As Integer
 
@@ -402,10 +402,10 @@ Partial Module MOD_PileSettlementAnalysis
             ' EnclosedB is indexed by section ID and is built only for non-helical piles. Helical
             ' points are always marked as cased.
             If ishelical = False Then
-                ReDim EnclosedB(NonHelicalSections.Count - 1)
-                For i = 0 To NonHelicalSections.Count - 1
+                ReDim EnclosedB(ModMain.NonHelicalSections.Count - 1)
+                For i = 0 To ModMain.NonHelicalSections.Count - 1
                     Dim CSection As SectionModule.ConcreteSection
-                    CSection = NonHelicalSections(i).GetConcreteSection()
+                    CSection = ModMain.NonHelicalSections(i).GetConcreteSection()
                     If CSection IsNot Nothing Then
                         EnclosedB(i) = CSection.HasExternalCasing()
                     Else
@@ -422,7 +422,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' pile from its head.
                 DepthLayerFromPoint = WaterSurfaceAtPile_z - STRP.Z(i)
 
-                tlayer = LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), DS.Stages(MyN), MyB, DS, False)
+                tlayer = ModMain.LayerAt_XYZ(MyN, STRP.X(i), STRP.Z(i), DS.Stages(MyN), MyB, DS, False)
 
                 If ishelical = True Then
 
@@ -522,10 +522,10 @@ Partial Module MOD_PileSettlementAnalysis
                 ' MySurfaceAng.
                 alpha_S = -LookLeft * MyAng
 
-                STRP.KaLat(i) = Coulomb_Ka(STRP.fr(MyN) * Math.PI / 180, BetaRes, alpha_S, 0, True, False)
+                STRP.KaLat(i) = MODsoils.Coulomb_Ka(STRP.fr(MyN) * Math.PI / 180, BetaRes, alpha_S, 0, True, False)
                 'Rev 15.11.1 '*Kp(i) = Coulomb_Kp(fr(MyN) * pi / 180, Sngs.MySurfaceAng(i), beta_S)
 
-                STRP.KpLat(i) = Coulomb_Kp(STRP.fr(MyN) * Math.PI / 180, STRP.MySurfaceAng(i), beta_S, 0, True, False, 0, 0)
+                STRP.KpLat(i) = MODsoils.Coulomb_Kp(STRP.fr(MyN) * Math.PI / 180, STRP.MySurfaceAng(i), beta_S, 0, True, False, 0, 0)
             Next i
             'END BETA ANGLE CALCULATION *******************
 
@@ -543,13 +543,13 @@ Partial Module MOD_PileSettlementAnalysis
             '4/17/2006 - this addresses vertical piles but division by zero in below with cos(AN)
             If Math.Round(Math.Cos(HP.Angle * Math.PI / 180), 3) = 0 Then 'vertical or close to vertical - NOTE: now finding closest side if outside of piles with 4.4.2008
                 A.X = HP.X
-                Y = Y_SurfaceGeneral(MyN, A.X, DS)
+                Y = ModMain.Y_SurfaceGeneral(MyN, A.X, DS)
                 A.Y = Y
             Else
                 ' Otherwise the pile is treated as a line through (HP.X, HP.Z) with slope
                 ' tan(angle), and intersected with the stage surface.
                 M = Math.Tan(HP.Angle * Math.PI / 180)
-                Find_Line_StageIntersection(True, HP.X, HP.Z, M, DS.Stages(MyN), A.X, A.Y)
+                ModMain.Find_Line_StageIntersection(True, HP.X, HP.Z, M, DS.Stages(MyN), A.X, A.Y)
             End If
 
             Return A

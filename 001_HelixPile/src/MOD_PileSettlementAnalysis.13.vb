@@ -81,18 +81,18 @@ Partial Module MOD_PileSettlementAnalysis
                 Select Case HA.MyTB.Adhesion_Mode
                     Case 0
                         .Add_SimpleText("By using a tri-linear approach similar to API, where:")
-                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.1", Math.Round(HA.MyTB.aC1, 3), " when c is smaller than c= " & Math.Round(HA.MyTB.Clim1, Project3D.GeneralInfo.RoundF) & GeneralInfo().UnitS)
-                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.2", Math.Round(HA.MyTB.aC2, 3), " when c is greater than c= " & Math.Round(HA.MyTB.Clim2, Project3D.GeneralInfo.RoundF) & GeneralInfo().UnitS)
+                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.1", Math.Round(HA.MyTB.aC1, 3), " when c is smaller than c= " & Math.Round(HA.MyTB.Clim1, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitS)
+                        .Add_SimpleEqual(GREEK_ALPHA, "c.factor.2", Math.Round(HA.MyTB.aC2, 3), " when c is greater than c= " & Math.Round(HA.MyTB.Clim2, MOD_3D_Project.Project3D.GeneralInfo.RoundF) & MOD_3D_Project.GeneralInfo().UnitS)
                         .Add_SimpleText("A linear interpolation is assumed for intermediate values")
                     Case 1
                         .Add_SimpleEqual(GREEK_ALPHA, "c.single", Math.Round(HA.MyTB.Cmult, 3), " single factor for all soil types that have a cohesive component.")
 
                     Case 2
                         Dim CHyperbolic As Double = 1.12
-                        If GeneralInfo().UnitSystem = 2 Then CHyperbolic = 56.2
-                        If GeneralInfo().UnitSystem > 2 Then CHyperbolic = Math.Round(56.2 * UnitConvert(1).S / UnitConvert(GeneralInfo().UnitSystem - 1).S, Project3D.GeneralInfo.RoundF + 1)
+                        If MOD_3D_Project.GeneralInfo().UnitSystem = 2 Then CHyperbolic = 56.2
+                        If MOD_3D_Project.GeneralInfo().UnitSystem > 2 Then CHyperbolic = Math.Round(56.2 * UnitConvert(1).S / UnitConvert(MOD_3D_Project.GeneralInfo().UnitSystem - 1).S, MOD_3D_Project.Project3D.GeneralInfo.RoundF + 1)
                         .Add_SimpleText("Alternative FHWA GEC 4 approach assumed, with hyperbolic method where:")
-                        .Add_TwoParameterFraction(GREEK_ALPHA, "c.Hyperbolic", CHyperbolic & GeneralInfo().UnitS, "", "c or S", "u", " adhesion factor, per FHWA GEC 4", " ")
+                        .Add_TwoParameterFraction(GREEK_ALPHA, "c.Hyperbolic", CHyperbolic & MOD_3D_Project.GeneralInfo().UnitS, "", "c or S", "u", " adhesion factor, per FHWA GEC 4", " ")
                         .Add_SimpleText("But maximum factor is limited to 3.5")
                     Case 3
                         .Add_SimpleText("FHWA GEC 8 approach assumed, with alpha between 0.55 and 0.45")
@@ -158,7 +158,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' PileStart is the distance along the pile to the first stress point at or below
                 ' the ground surface. If no point qualifies, it stays 0.
                 For A2 = 0 To LastIndex
-                    ADJ1 = Y_SurfaceGeneral(MyN, .x(A2), DS)
+                    ADJ1 = ModMain.Y_SurfaceGeneral(MyN, .x(A2), DS)
                     If .z(A2) <= ADJ1 Then
                         PileSTart = StressPointDistanceFromStart(A2, STRP)
                         Exit For
@@ -191,12 +191,12 @@ Partial Module MOD_PileSettlementAnalysis
 
                     ' Material codes 0, 1 and 2 select adhesion table columns 2, 0 and 9. Any
                     ' other code keeps the column chosen for the previous point.
-                    If NonHelicalSections(HP.Li(Li).NonHelicalIndex).getExternalMaterial() = 0 Then
+                    If ModMain.NonHelicalSections(HP.Li(Li).NonHelicalIndex).getExternalMaterial() = 0 Then
                         ColA = 2
 
-                    ElseIf NonHelicalSections(HP.Li(Li).NonHelicalIndex).getExternalMaterial() = 1 Then
+                    ElseIf ModMain.NonHelicalSections(HP.Li(Li).NonHelicalIndex).getExternalMaterial() = 1 Then
                         ColA = 0
-                    ElseIf NonHelicalSections(HP.Li(Li).NonHelicalIndex).getExternalMaterial() = 2 Then
+                    ElseIf ModMain.NonHelicalSections(HP.Li(Li).NonHelicalIndex).getExternalMaterial() = 2 Then
                         ColA = 9
                     End If
 
@@ -207,7 +207,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' set up interface friction
                     If .c(A2) > 0 Or .SL(A2).SoilType = 4 Then
 
-                        ADJE = Tieback.TB_AdhesionTB(HA.MyTB, .c(A2), ColA, ES, .SL(A2), ADJ1, .SVeff(A2), HP.PileInstallMethod, SinglesOrInitial)
+                        ADJE = MOD_Tiebacks.Tieback.TB_AdhesionTB(HA.MyTB, .c(A2), ColA, ES, .SL(A2), ADJ1, .SVeff(A2), HP.PileInstallMethod, SinglesOrInitial)
                         ' Writes back into STRP, so later reads of c and fr at this point return
                         ' the rock strength with zero friction.
                         If SinglesOrInitial Then ' in case it is rock... than change phi and c...
@@ -231,7 +231,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                     End If
 
-                    If NonHelicalSections(HP.Li(Li).NonHelicalIndex).getExternalMaterial() = 0 Then
+                    If ModMain.NonHelicalSections(HP.Li(Li).NonHelicalIndex).getExternalMaterial() = 0 Then
 
                         ' The percentage becomes a fraction of phi. For example, DFRP=67 gives an
                         ' interface angle of 0.67 phi.
@@ -248,7 +248,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                         End If
 
-                    ElseIf NonHelicalSections(HP.Li(Li).NonHelicalIndex).getExternalMaterial() = 1 Then
+                    ElseIf ModMain.NonHelicalSections(HP.Li(Li).NonHelicalIndex).getExternalMaterial() = 1 Then
                         DTOD = HA.DFRC / 100
                         ' Concrete on rock keeps full cohesion through ADJE=1 but drops the
                         ' friction term.
@@ -265,7 +265,7 @@ Partial Module MOD_PileSettlementAnalysis
                             .c(A2) = Math.Max(.SL(A2).Bond * ConvC, 0.0)
 
                         End If
-                    ElseIf NonHelicalSections(HP.Li(Li).NonHelicalIndex).getExternalMaterial() = 2 Then
+                    ElseIf ModMain.NonHelicalSections(HP.Li(Li).NonHelicalIndex).getExternalMaterial() = 2 Then
 
                         DTOD = HA.DFRC / 100
 
@@ -325,7 +325,7 @@ Partial Module MOD_PileSettlementAnalysis
             Select Case HA.LimitShaftResistanceMode
                 Case 1 'Micropiles
                     Dim GenInfo As ProjectInfoHelper.ProjectInfo2
-                    GenInfo = GeneralInfo()
+                    GenInfo = MOD_3D_Project.GeneralInfo()
                     QLimitAdjust = MOD_Pile_DRILLED.FHWA_DRILLED_PILE_METHODS.FHWA_1999_qsMaxSands(GenInfo)
                     For a2 = 0 To STRP.tf_shaft.GetUpperBound(0)
                         ' The cap applies to every soil type except 5, and it runs after the

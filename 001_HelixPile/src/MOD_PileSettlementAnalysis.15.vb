@@ -8,12 +8,12 @@ Partial Module MOD_PileSettlementAnalysis
         ''' and cylinder arrays, so they always agree at overridden points.
         ''' </summary>
         Public Sub SetStressPointDesignShearTexasCone(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef DS As MOD_DesignSection.DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef SPT As SPT_Record)
-            Dim YSurface As Double = Y_Surface(MyN, HP.X, DS.Stages(MyN))
+            Dim YSurface As Double = ModMain.Y_Surface(MyN, HP.X, DS.Stages(MyN))
             MyXL.Add_SimpleText("Texas DOT methods used for shaft resistance in conjunction with Texas Cone SPT.")
             MyXL.Add_SimpleText("These will override previous calculations where an SPT value can be obtained.")
 
-            Dim ConversionLengthEngSI As UnitConversion = New UnitConversion
-            ConversionLengthEngSI = DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
+            Dim ConversionLengthEngSI As ModMain.UnitConversion = New ModMain.UnitConversion
+            ConversionLengthEngSI = ModMain.DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
             ' Only augered-grout installs pass False as grav; every other install method passes
             ' True.
             Dim grav As Boolean = True
@@ -60,12 +60,12 @@ Partial Module MOD_PileSettlementAnalysis
         ''' ForceHardShale setting are also passed to the side shear calculation.
         ''' </summary>
         Public Sub SetStressPointDesignShearTexasConeSalman(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef DS As MOD_DesignSection.DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef SPT As SPT_Record)
-            Dim YSurface As Double = Y_Surface(MyN, HP.X, DS.Stages(MyN))
+            Dim YSurface As Double = ModMain.Y_Surface(MyN, HP.X, DS.Stages(MyN))
             MyXL.Add_SimpleText("Texas DOT method, modified by Salman 2021 used for shaft resistance in conjunction with Texas Cone SPT.")
             MyXL.Add_SimpleText("These will override previous calculations where an SPT value can be obtained.")
 
-            Dim ConversionLengthEngSI As UnitConversion = New UnitConversion
-            ConversionLengthEngSI = DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
+            Dim ConversionLengthEngSI As ModMain.UnitConversion = New ModMain.UnitConversion
+            ConversionLengthEngSI = ModMain.DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
             Dim grav As Boolean = True
             If HP.PileInstallMethod = PileInstallType.Augered_grout Then grav = False
 
@@ -107,12 +107,12 @@ Partial Module MOD_PileSettlementAnalysis
         ''' Same flow again, adding recovery at depth and the rock qu and TCP limit settings.
         ''' </summary>
         Public Sub SetStressPointDesignShearTexasConeSalman2024(ByRef MyN As Integer, ByRef STRP As MOD_HelicalPileResults.StressPoint, ByRef DS As MOD_DesignSection.DesignSection, ByRef HA As Helical_Analysis_Settings, ByRef tempECHO As String, ByRef HS As Helical_Anchor, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef HP As Helical_Pile, ByRef SPT As SPT_Record)
-            Dim YSurface As Double = Y_Surface(MyN, HP.X, DS.Stages(MyN))
+            Dim YSurface As Double = ModMain.Y_Surface(MyN, HP.X, DS.Stages(MyN))
             MyXL.Add_SimpleText("Texas DOT method, modified by Salman 2021 used for shaft resistance in conjunction with Texas Cone SPT.")
             MyXL.Add_SimpleText("These will override previous calculations where an SPT value can be obtained.")
 
-            Dim ConversionLengthEngSI As UnitConversion = New UnitConversion
-            ConversionLengthEngSI = DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
+            Dim ConversionLengthEngSI As ModMain.UnitConversion = New ModMain.UnitConversion
+            ConversionLengthEngSI = ModMain.DetermineUnitConvertor(1, DS.ProjectInfo.UnitSystem)
             Dim grav As Boolean = True
             If HP.PileInstallMethod = PileInstallType.Augered_grout Then grav = False
 
@@ -211,8 +211,8 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' The starting perimeter comes from the first Li segment. It then carries forward as
             ' the previous point's perimeter.
-            Dim D As Double = NonHelicalSections(HP.Li(0).NonHelicalIndex).GetD * DS.ProjectInfo.ConvDX
-            Dim PER As Double = NonHelicalSections(HP.Li(0).NonHelicalIndex).getPerimeter * DS.ProjectInfo.ConvDX
+            Dim D As Double = ModMain.NonHelicalSections(HP.Li(0).NonHelicalIndex).GetD * DS.ProjectInfo.ConvDX
+            Dim PER As Double = ModMain.NonHelicalSections(HP.Li(0).NonHelicalIndex).getPerimeter * DS.ProjectInfo.ConvDX
             Dim SHAFT_GEO As Double = 0.0#
             Dim Dlen As Double
             Dim PERn As Double
@@ -234,11 +234,11 @@ Partial Module MOD_PileSettlementAnalysis
 liGood:
                     ' Position within the segment. Li = 2, dL = 4, Lphalf = 3 gives ff = 0.25.
                     Dim ff As Single = (Lphalf - HP.Li(JJ).Li) / HP.Li(JJ).dL 'fraction to go for the diameter
-                    D = NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getD * DS.ProjectInfo.ConvDX
-                    PERn = NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getPerimeter * DS.ProjectInfo.ConvDX
+                    D = ModMain.NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getD * DS.ProjectInfo.ConvDX
+                    PERn = ModMain.NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getPerimeter * DS.ProjectInfo.ConvDX
                     If HP.Li(JJ).IsTampered Then
-                        D = NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getD(ff, HP.Li(JJ).PreviousSection, True) * DS.ProjectInfo.ConvDX
-                        PERn = NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getPerimeter(ff, HP.Li(JJ).PreviousSection, True) * DS.ProjectInfo.ConvDX
+                        D = ModMain.NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getD(ff, HP.Li(JJ).PreviousSection, True) * DS.ProjectInfo.ConvDX
+                        PERn = ModMain.NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getPerimeter(ff, HP.Li(JJ).PreviousSection, True) * DS.ProjectInfo.ConvDX
                     End If
 
                     Dlen = StressPointDistanceFromNodes(count - 1, count, SP)
@@ -254,18 +254,18 @@ liGood:
 
                 'get the length of the pile
                 Dim LPILE As Double = HP.GetLength
-                Dim MyHFINS As New List(Of PileFinConfiguration)
+                Dim MyHFINS As New List(Of MOD_PileFins.PileFinConfiguration)
                 ' LSTARTF and MyHFINS are filled together, so equal indices refer to the same fin.
                 ' Fins with an unknown config tag or a negative start are left out of both lists.
                 For Each ff In HP.MyFins
 
                     'find the relevant config
-                    Dim IDXCF As Integer = PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, ff.CONFIG_TAG)
+                    Dim IDXCF As Integer = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, ff.CONFIG_TAG)
                     If IDXCF < 0 Then Continue For
                     Dim LS As Double = ff.GetLstart(LPILE, 0.0#)
                     If LS < 0 Then Continue For
                     LSTARTF.Add(LS)
-                    MyHFINS.Add(Project3D.PileFinConfigs(IDXCF).Clone(False))
+                    MyHFINS.Add(MOD_3D_Project.Project3D.PileFinConfigs(IDXCF).Clone(False))
                 Next
 
                 ' The starting perimeter is adjusted for fins at the point before the fixed-length
@@ -288,11 +288,11 @@ liGood:
 
 liGoodA:
                     Dim ff As Single = (Lphalf - HP.Li(JJ).Li) / HP.Li(JJ).dL 'fraction to go for the diameter
-                    D = NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getD * DS.ProjectInfo.ConvDX
-                    PERn = NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getPerimeter * DS.ProjectInfo.ConvDX
+                    D = ModMain.NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getD * DS.ProjectInfo.ConvDX
+                    PERn = ModMain.NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getPerimeter * DS.ProjectInfo.ConvDX
                     If HP.Li(JJ).IsTampered Then
-                        D = NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getD(ff, HP.Li(JJ).PreviousSection, True) * DS.ProjectInfo.ConvDX
-                        PERn = NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getPerimeter(ff, HP.Li(JJ).PreviousSection, True) * DS.ProjectInfo.ConvDX
+                        D = ModMain.NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getD(ff, HP.Li(JJ).PreviousSection, True) * DS.ProjectInfo.ConvDX
+                        PERn = ModMain.NonHelicalSections(HP.Li(JJ).NonHelicalIndex).getPerimeter(ff, HP.Li(JJ).PreviousSection, True) * DS.ProjectInfo.ConvDX
                     End If
 
                     'here recalculate for the fins is present
@@ -320,7 +320,7 @@ liGoodA:
 
             Dim LAT As Double = StressPointDistanceFromStart(i, SP)
 
-            Dim IDxCFG As Integer = PileFinConfiguration.ReturnFinConfigIndexAtLength(LSTARTF, MyFINS, LAT, MyI)
+            Dim IDxCFG As Integer = MOD_PileFins.PileFinConfiguration.ReturnFinConfigIndexAtLength(LSTARTF, MyFINS, LAT, MyI)
             Dim Dfin As Double = MyFINS(IDxCFG).ReturnFinAtDepth(LAT, MyI.ConvLD, LSTARTF(IDxCFG), True)
 
             Dim PEROUTZ As Double = MyFINS(IDxCFG).ReturnPerimeterFullNH(MyPER, Dfin, MyI)
@@ -354,7 +354,7 @@ liGoodA:
             If H.HasExternalRC Then defualMethod = False
             Dim FinCONdx As Integer = -1
             If H.HasFins Then
-                FinCONdx = PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                FinCONdx = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
                 If FinCONdx >= 0 Then defualMethod = False
             End If
 
@@ -387,8 +387,8 @@ liGoodA:
                 Dim PerZ As Double = 0
                 Dim PerimeterZk As Double
                 Dim DLen As Double
-                Dim MyCONFIG As PileFinConfiguration = Nothing
-                If FinCONdx >= 0 Then MyCONFIG = Project3D.PileFinConfigs(FinCONdx)
+                Dim MyCONFIG As MOD_PileFins.PileFinConfiguration = Nothing
+                If FinCONdx >= 0 Then MyCONFIG = MOD_3D_Project.Project3D.PileFinConfigs(FinCONdx)
 
                 PerimeterZk = Return_ShaftGroutPerimeterAtPoint(SP, 0, H, DS, HP, MyCONFIG)
                 For count = i + 1 To SP.X.GetUpperBound(0)
@@ -428,13 +428,13 @@ liGoodA:
             If H.HasExternalPipe Then defualMethod = False
             If H.HasExternalRC Then defualMethod = False
             Dim FinCONdx As Integer = -1
-            Dim MyCONFIG As PileFinConfiguration = Nothing
+            Dim MyCONFIG As MOD_PileFins.PileFinConfiguration = Nothing
             If OptConsiderFINS Then
                 If H.HasFins Then
-                    FinCONdx = PileFinConfiguration.ReturnIndexFromTag(Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
+                    FinCONdx = MOD_PileFins.PileFinConfiguration.ReturnIndexFromTag(MOD_3D_Project.Project3D.PileFinConfigs, H.MyFin.CONFIG_TAG)
                     If FinCONdx >= 0 Then
                         defualMethod = False
-                        MyCONFIG = Project3D.PileFinConfigs(FinCONdx)
+                        MyCONFIG = MOD_3D_Project.Project3D.PileFinConfigs(FinCONdx)
                     End If
                 End If
             End If

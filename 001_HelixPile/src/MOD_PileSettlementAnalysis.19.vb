@@ -224,7 +224,7 @@ Partial Module MOD_PileSettlementAnalysis
 
 
         Public Function CalculatePlateCapGEO_ULT(ByRef P As MOD_Helical.HelicPlateResults, ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef GWT As MODwater.GroundWaterStageData, ByRef MyB As BoringHelpers.Boring, ByRef MySoils As List(Of MODsoils.Soil), ByRef tempUserCode As SoilCodeDefaults.SoilCodeSet, ByRef DS1 As MOD_DesignSection.DesignSection, ByRef UseCustomLineMode As Boolean, ByRef SP As MOD_Helical.Helical_Pile, ByRef QT As Double, ByRef MyXL As FormulaFormatting.FractionBuilder, ByRef MyDES As String, ByRef HA As MOD_HelicalPileAnalysisSettings.Helical_Analysis_Settings, ByRef HP As MOD_Helical.Helical_Pile, ByRef IncludeSuInstallEffects As Boolean, OptSetPlateCap As Integer, ByRef P3 As MOD_3D_Project.Project3D_Deep) As Double
-            MyXL.Add_SimpleText("Plate bearing capacity calculations plate at El. " & Math.Round(P.Z, 3) & GeneralInfo().UnitL & " , and x= " & Math.Round(P.X, 3) & GeneralInfo().UnitL & ", stage: " & ST.Name)
+            MyXL.Add_SimpleText("Plate bearing capacity calculations plate at El. " & Math.Round(P.Z, 3) & MOD_3D_Project.GeneralInfo().UnitL & " , and x= " & Math.Round(P.X, 3) & MOD_3D_Project.GeneralInfo().UnitL & ", stage: " & ST.Name)
 
             Dim Q As Double
 

@@ -231,7 +231,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Ac = H.RC.A
                 Asteel = H.RC.ReturnTotalLongBarArea()
                 Ac -= Asteel
-                Dim myE As Double = Ac * (Concrete(H.RC.ConcMatIndex).E) + Asteel & RebarSteel(H.RC.RebarMatIndex).E
+                Dim myE As Double = Ac * (ModMain.Concrete(H.RC.ConcMatIndex).E) + Asteel & ModMain.RebarSteel(H.RC.RebarMatIndex).E
                 IA = 1 / H.E
                 Kx += Ac
                 If OptIncludeAeff Then
@@ -312,10 +312,10 @@ Partial Module MOD_PileSettlementAnalysis
 
         Public Function Kaxial_ShaftNH(ByRef MyN As Integer, ByRef L As Double, ByVal sectionId As Integer, ByRef HA As Helical_Analysis_Settings,
                              ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef OptIncludeCorrosion As Boolean, ByRef OptIncludeAeff As Boolean, ByRef Lpos As Double) As Double
-            Dim Kx As Double = NonHelicalSections(sectionId).getA(False)
+            Dim Kx As Double = ModMain.NonHelicalSections(sectionId).getA(False)
             ''E in [psi]'
             If L <= 0 Then Kx = 0 : Return Kx
-            Kx = Kx * NonHelicalSections(sectionId).getE * MyI.ConvFY
+            Kx = Kx * ModMain.NonHelicalSections(sectionId).getE * MyI.ConvFY
             '/ in [ft]'
             Kx = Kx / (L * MyI.ConvLD)
             Return Kx
@@ -448,7 +448,7 @@ Partial Module MOD_PileSettlementAnalysis
             If Not PC.DefineFromSlope Then
                 ' The criterion line from its start point is extended to meet the pile curve. With
                 ' no intersection the result is False and yVAL and Pval are left untouched.
-                If (Find_Line_SurfaceIntersection(PYcriteria.y(0), PYcriteria.P(0), myM, yC, PcInt, PYpile.y, PYpile.P, True)) Then
+                If (ModMain.Find_Line_SurfaceIntersection(PYcriteria.y(0), PYcriteria.P(0), myM, yC, PcInt, PYpile.y, PYpile.P, True)) Then
                     hasValue = True
                     Pval = PcInt
                     yVAL = yC
@@ -605,14 +605,14 @@ Partial Module MOD_PileSettlementAnalysis
             ' There is one weight per pile segment, in the order of HP.Li.
             For i = 1 To nL
                 'not a true base area for the pile.
-                Dim C As ConcreteSection = NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).getConcreteSection
+                Dim C As ConcreteSection = ModMain.NonHelicalSections(HP.Li(i - 1).NonHelicalIndex).getConcreteSection
                 ' Negative material indices are clamped to 0 so the material lookups stay in
                 ' range.
                 C.ConcMatIndex = Math.Max(C.ConcMatIndex, 0)
                 C.RebarMatIndex = Math.Max(C.RebarMatIndex, 0)
                 Lx.Add(C.GetWeight(MyI, ModMain.Concrete, ModMain.Timber, ModMain.Steel))
             Next
-            Return CalculatePileWeightOnStressPoints(HRES.StressPoints(MyN), Lx, LoadType, MyI, Nothing, Concrete, Steel, Timber, HP)
+            Return CalculatePileWeightOnStressPoints(HRES.StressPoints(MyN), Lx, LoadType, MyI, Nothing, ModMain.Concrete, ModMain.Steel, ModMain.Timber, HP)
         End Function
     End Class
 End Module

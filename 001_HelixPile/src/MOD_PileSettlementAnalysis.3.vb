@@ -31,7 +31,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             ' A stage that is not active only gets ResultsExist cleared. The tip soil, the FS
             ' values, their report lines and the mesh count are still worked out beforehand.
-            Dim MyTB As Tieback
+            Dim MyTB As MOD_Tiebacks.Tieback
             Dim SoilsToUseNeg As New SoilCodeDefaults.SoilCodeSet
             Dim SC = SoilsToUseNeg
             Dim FS_Side, FS_Bearing As Double
@@ -62,7 +62,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' give XN = X and YN = Z - 10.
             XN = SP.X - (SP.Lfree + SP.Lfix) * Math.Cos((SP.Angle) * Math.PI / 180)
             YN = SP.Z - (SP.Lfree + SP.Lfix) * Math.Sin((SP.Angle) * Math.PI / 180)
-            Soils_N = SoilAt_XYZ(MyN, XN, YN, DS, MyB, MySoils, SoilsToUseNeg, True, DS.UseCustomLineMode, False, False, P3)
+            Soils_N = ModMain.SoilAt_XYZ(MyN, XN, YN, DS, MyB, MySoils, SoilsToUseNeg, True, DS.UseCustomLineMode, False, False, P3)
             GroundUplift = False
             ' Only the sign of the stage axial force matters here. A negative Fx marks uplift, and
             ' that flag reaches the shaft FS only, not the bearing FS.
@@ -156,7 +156,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If HA.PileSTRcode >= 0 Then
                     MyXL.Add_SimpleText("Allowable stress factor selected according to building code: " & MOD_PileStrFactors.PileSTRCodes(HA.PileSTRcode).Decribe)
                     RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH(SP, MyN, p, MOD_PileStrFactors.PileSTRCodes(HA.PileSTRcode), DS.ProjectInfo, MyXL, False, RES, HA)
-                    MyXL.Add_SimpleEqual("P", "DES.CAP.STR.1", Math.Round(RES.PallSTR(MyN), Project3D.GeneralInfo.RoundF), DS.ProjectInfo.UnitF)
+                    MyXL.Add_SimpleEqual("P", "DES.CAP.STR.1", Math.Round(RES.PallSTR(MyN), MOD_3D_Project.Project3D.GeneralInfo.RoundF), DS.ProjectInfo.UnitF)
                     RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH(SP, MyN, -1, MOD_PileStrFactors.PileSTRCodes(HA.PileSTRcode), DS.ProjectInfo, MyXL, False, RES, HA)
                 Else
                     Dim FS_STR As Double = 1.0
@@ -218,7 +218,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' Same flow as the normal helix pile, with these differences: Lfix is reset from the
             ' pile length, column settlement runs on the stress points, and the capacities are
             ' taken from the geotechnical side only.
-            Dim MyTB As Tieback
+            Dim MyTB As MOD_Tiebacks.Tieback
             Dim SoilsToUseNeg As New SoilCodeDefaults.SoilCodeSet
             Dim SC = SoilsToUseNeg
             Dim FS_Side, FS_Bearing As Double
@@ -244,7 +244,7 @@ Partial Module MOD_PileSettlementAnalysis
             Soils_N = New Soil
             XN = SP.X - (SP.Lfree + SP.Lfix) * Math.Cos((SP.Angle) * Math.PI / 180)
             YN = SP.Z - (SP.Lfree + SP.Lfix) * Math.Sin((SP.Angle) * Math.PI / 180)
-            Soils_N = SoilAt_XYZ(MyN, XN, YN, DS, MyB, MySoils, SoilsToUseNeg, True, DS.UseCustomLineMode, False, False, P3)
+            Soils_N = ModMain.SoilAt_XYZ(MyN, XN, YN, DS, MyB, MySoils, SoilsToUseNeg, True, DS.UseCustomLineMode, False, False, P3)
             GroundUplift = False
             If RES.Fx(MyN) < 0 Then GroundUplift = True
             FS_Side = DS.Return_FS_Shaft(MyN, DS, False, SP.PileInstallMethod, GroundUplift, HA)

@@ -8,7 +8,7 @@ Partial Module MOD_PyPile
             For i = 1 To nl
                 ' Section types 3, 0, 8, 1 and 2 get nonlinear sections. Any other type falls
                 ' through to an elastic section.
-                Select Case NonHelicalSections(pile.Li(i - 1).NonHelicalIndex).SectionType
+                Select Case ModMain.NonHelicalSections(pile.Li(i - 1).NonHelicalIndex).SectionType
                     Case 3 ' steel
                         steelSectionNh(pile, pile.Li(i - 1).NonHelicalIndex)
                     Case 0 ' concrete circular
@@ -30,35 +30,35 @@ Partial Module MOD_PyPile
         End Sub
         Sub addLsec(i)
 
-            Dim A As Double = GeneralInfo.ConvDX ^ 4
-            Dim INER As Double = GeneralInfo.ConvDX ^ 2
-            Dim D As Double = GeneralInfo.ConvDX
+            Dim A As Double = MOD_3D_Project.GeneralInfo.ConvDX ^ 4
+            Dim INER As Double = MOD_3D_Project.GeneralInfo.ConvDX ^ 2
+            Dim D As Double = MOD_3D_Project.GeneralInfo.ConvDX
             Dim E As Double
 
             ' For unit systems 1, 3 and 5, stresses are scaled by 1/ConvDX^2. Every other system
             ' uses ConvE directly.
-            If GeneralInfo.UnitSystem = 1 Or GeneralInfo.UnitSystem = 5 Or GeneralInfo.UnitSystem = 3 Then
-                E = 1 / GeneralInfo.ConvDX ^ 2
+            If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Or MOD_3D_Project.GeneralInfo.UnitSystem = 5 Or MOD_3D_Project.GeneralInfo.UnitSystem = 3 Then
+                E = 1 / MOD_3D_Project.GeneralInfo.ConvDX ^ 2
             Else
-                E = GeneralInfo.ConvE
+                E = MOD_3D_Project.GeneralInfo.ConvE
             End If
 
             ' The unit factors are passed positionally to getElasticSection, so their order must
             ' match its parameter list.
-            PileSections.Add(NonHelicalSections(Li(i - 1).NonHelicalIndex).getElasticSection(i - 1, INER, D, E, A))
+            PileSections.Add(ModMain.NonHelicalSections(Li(i - 1).NonHelicalIndex).getElasticSection(i - 1, INER, D, E, A))
         End Sub
 
         Sub steelPipeInput(ByRef section As Helical_Anchor, ByRef pile As Helical_Pile)
 
 
             Dim E As Double
-            If GeneralInfo.UnitSystem = 1 Or GeneralInfo.UnitSystem = 5 Or GeneralInfo.UnitSystem = 3 Then
-                E = 1 / GeneralInfo.ConvDX ^ 2
+            If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Or MOD_3D_Project.GeneralInfo.UnitSystem = 5 Or MOD_3D_Project.GeneralInfo.UnitSystem = 3 Then
+                E = 1 / MOD_3D_Project.GeneralInfo.ConvDX ^ 2
             Else
-                E = GeneralInfo.ConvE
+                E = MOD_3D_Project.GeneralInfo.ConvE
             End If
 
-            Dim D As Double = GeneralInfo.ConvDX
+            Dim D As Double = MOD_3D_Project.GeneralInfo.ConvDX
             ' Strengths and moduli are both stresses, so they share one conversion factor.
             Dim N As Double = E
             materials.Add(New steel01)
@@ -82,10 +82,10 @@ Partial Module MOD_PyPile
                 Dim Rm As Integer = section.RC.RebarMatIndex
                 materials.Add(New concPopovic)
                 materials(materials.Count - 1).id = 100004
-                materials(materials.Count - 1).inputconcrete(Concrete(section.RC.ConcMatIndex).Fc * N, 0.002, Concrete(section.RC.ConcMatIndex).E * E)
+                materials(materials.Count - 1).inputconcrete(ModMain.Concrete(section.RC.ConcMatIndex).Fc * N, 0.002, ModMain.Concrete(section.RC.ConcMatIndex).E * E)
                 materials.Add(New steel01)
                 materials(materials.Count - 1).id = 100005
-                materials(materials.Count - 1).inputsteel(RebarSteel(Rm).Fc * N, RebarSteel(Rm).E * E)
+                materials(materials.Count - 1).inputsteel(ModMain.RebarSteel(Rm).Fc * N, ModMain.RebarSteel(Rm).E * E)
             End If
 
             ' Sections are added in a fixed order: bare shaft, then grouted, then external, then
@@ -123,7 +123,7 @@ Partial Module MOD_PyPile
                 Dim cr As New concreteCirc With {.GENERAL_TYPE = 5}
                 ' Only the first rebar layer, RStop(0), defines the jacket. The bar area is an
                 ' area, so it scales by D squared.
-                cr.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                cr.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), ModMain.Concrete(section.RC.ConcMatIndex).E * E)
                 ' Type 5 is the concrete jacket with the steel pipe inside it.
                 cr.InputPipe(materials(0).id, section.Dp * D, section.Tp * D, section.E * E)
                 cr.GENERAL_TYPE = 5
@@ -134,7 +134,7 @@ Partial Module MOD_PyPile
                 If pile.LrcONLY > 0 Then
                     LrcONLY = pile.LrcONLY
                     Dim cr2 As New concreteCirc With {.GENERAL_TYPE = 6}
-                    cr2.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                    cr2.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), ModMain.Concrete(section.RC.ConcMatIndex).E * E)
                     cr2.GENERAL_TYPE = 6
 
                     PileSections.Add(cr2)
@@ -145,7 +145,7 @@ Partial Module MOD_PyPile
                 PileSections(PileSections.Count - 1).inputSteelPipe(materials(0).id, materials(2).id, materials(1).id, (section.Dp - 2 * section.Tp) * D, section.Dp * D, section.E * E, pile.ShaftGroutDiameter * D, section.Ec * E, section.ExternalPipe.Dp * D, section.ExternalPipe.Tp * D)
             ElseIf section.HasExternalRC And pile.ShaftIsGrouted Then
                 Dim a As New concreteCirc
-                a.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                a.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), ModMain.Concrete(section.RC.ConcMatIndex).E * E)
                 a.InputPipe(materials(0).id, section.Dp * D, section.Tp * D, section.E * E)
                 PileSections.Add(a)
             End If
@@ -154,13 +154,13 @@ Partial Module MOD_PyPile
         Sub squareSolidInput(ByRef section As Helical_Anchor, ByRef pile As Helical_Pile)
 
             Dim E As Double
-            If GeneralInfo.UnitSystem = 1 Or GeneralInfo.UnitSystem = 5 Or GeneralInfo.UnitSystem = 3 Then
-                E = 1 / GeneralInfo.ConvDX ^ 2
+            If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Or MOD_3D_Project.GeneralInfo.UnitSystem = 5 Or MOD_3D_Project.GeneralInfo.UnitSystem = 3 Then
+                E = 1 / MOD_3D_Project.GeneralInfo.ConvDX ^ 2
             Else
-                E = GeneralInfo.ConvE
+                E = MOD_3D_Project.GeneralInfo.ConvE
             End If
 
-            Dim D As Double = GeneralInfo.ConvDX
+            Dim D As Double = MOD_3D_Project.GeneralInfo.ConvDX
             Dim N As Double = E
             materials.Add(New steel01)
             materials(materials.Count - 1).id = 100001
@@ -198,7 +198,7 @@ Partial Module MOD_PyPile
                 externalF = pile.Lexternal
                 LrcONLY = pile.LrcONLY
                 Dim cr As New concreteCirc With {.GENERAL_TYPE = 5}
-                cr.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                cr.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), ModMain.Concrete(section.RC.ConcMatIndex).E * E)
 
                 Dim dd As Double = section.Dp * D
 
@@ -212,7 +212,7 @@ Partial Module MOD_PyPile
                 PileSections.Add(cr)
                 If pile.LrcONLY > 0 Then
                     Dim cr2 As New concreteCirc With {.GENERAL_TYPE = 6}
-                    cr2.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                    cr2.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), ModMain.Concrete(section.RC.ConcMatIndex).E * E)
                     cr2.GENERAL_TYPE = 6
 
                     PileSections.Add(cr2)
@@ -225,7 +225,7 @@ Partial Module MOD_PyPile
 
             ElseIf section.HasExternalRC And pile.ShaftIsGrouted Then
                 Dim a As New concreteCirc
-                a.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                a.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), ModMain.Concrete(section.RC.ConcMatIndex).E * E)
 
 
                 Dim dd As Double = section.Dp * D
@@ -245,13 +245,13 @@ Partial Module MOD_PyPile
         Sub squareHollowInput(ByRef section As Helical_Anchor, ByRef pile As Helical_Pile)
 
             Dim E As Double
-            If GeneralInfo.UnitSystem = 1 Or GeneralInfo.UnitSystem = 5 Or GeneralInfo.UnitSystem = 3 Then
-                E = 1 / GeneralInfo.ConvDX ^ 2
+            If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Or MOD_3D_Project.GeneralInfo.UnitSystem = 5 Or MOD_3D_Project.GeneralInfo.UnitSystem = 3 Then
+                E = 1 / MOD_3D_Project.GeneralInfo.ConvDX ^ 2
             Else
-                E = GeneralInfo.ConvE
+                E = MOD_3D_Project.GeneralInfo.ConvE
             End If
 
-            Dim D As Double = GeneralInfo.ConvDX
+            Dim D As Double = MOD_3D_Project.GeneralInfo.ConvDX
             Dim N As Double = E
             materials.Add(New steel01)
             materials(materials.Count - 1).id = 100001
@@ -271,10 +271,10 @@ Partial Module MOD_PyPile
                 Dim Rm As Integer = section.RC.RebarMatIndex
                 materials.Add(New concPopovic)
                 materials(materials.Count - 1).id = 100004
-                materials(materials.Count - 1).inputconcrete(Concrete(section.RC.ConcMatIndex).Fc * N, 0.002, Concrete(section.RC.ConcMatIndex).E * E)
+                materials(materials.Count - 1).inputconcrete(ModMain.Concrete(section.RC.ConcMatIndex).Fc * N, 0.002, ModMain.Concrete(section.RC.ConcMatIndex).E * E)
                 materials.Add(New steel01)
                 materials(materials.Count - 1).id = 100005
-                materials(materials.Count - 1).inputsteel(RebarSteel(Rm).Fc * N, RebarSteel(Rm).E * E)
+                materials(materials.Count - 1).inputsteel(ModMain.RebarSteel(Rm).Fc * N, ModMain.RebarSteel(Rm).E * E)
             End If
 
             PileSections.Add(New SteelHollowSquare)
@@ -298,14 +298,14 @@ Partial Module MOD_PyPile
                 externalF = pile.Lexternal
                 LrcONLY = pile.LrcONLY
                 Dim cr As New concreteCirc With {.GENERAL_TYPE = 5}
-                cr.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                cr.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), ModMain.Concrete(section.RC.ConcMatIndex).E * E)
                 ' The tube's width and depth are both given as Dp, which makes it square.
                 cr.InputHS(materials(0).id, section.Dp * D, section.Dp * D, section.Tp * D, section.E * E)
 
                 PileSections.Add(cr)
                 If pile.LrcONLY > 0 Then
                     Dim cr2 As New concreteCirc With {.GENERAL_TYPE = 6}
-                    cr2.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                    cr2.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), ModMain.Concrete(section.RC.ConcMatIndex).E * E)
                     cr2.GENERAL_TYPE = 6
 
                     PileSections.Add(cr2)
@@ -316,7 +316,7 @@ Partial Module MOD_PyPile
                 PileSections(PileSections.Count - 1).inputSteelHollowSquare(materials(0).id, materials(2).id, materials(1).id, section.Dp * D, section.Tp * D, section.E * E, pile.ShaftGroutDiameter * D, section.Ec * E, section.ExternalPipe.Dp * D, section.ExternalPipe.Tp * D)
             ElseIf section.HasExternalRC And pile.ShaftIsGrouted Then
                 Dim a As New concreteCirc With {.GENERAL_TYPE = 1}
-                a.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), Concrete(section.RC.ConcMatIndex).E * E)
+                a.inputConcreteCircular(100004, 100004, 100005, section.RC.H * D, section.RC.RStop(0).C * D, section.RC.RStop(0).N, section.RC.RStop(0).R.Ast * (D ^ 2), ModMain.Concrete(section.RC.ConcMatIndex).E * E)
                 a.InputHS(materials(0).id, section.Dp * D, section.Dp * D, section.Tp * D, section.E * E)
                 PileSections.Add(a)
 
@@ -325,23 +325,23 @@ Partial Module MOD_PyPile
 
 
         Sub steelSectionNh(pile, id)
-            Dim A As Double = GeneralInfo.ConvDX ^ 4
-            Dim INER As Double = GeneralInfo.ConvDX ^ 2
-            Dim D As Double = GeneralInfo.ConvDX
+            Dim A As Double = MOD_3D_Project.GeneralInfo.ConvDX ^ 4
+            Dim INER As Double = MOD_3D_Project.GeneralInfo.ConvDX ^ 2
+            Dim D As Double = MOD_3D_Project.GeneralInfo.ConvDX
             Dim E As Double
-            If GeneralInfo.UnitSystem = 1 Or GeneralInfo.UnitSystem = 5 Or GeneralInfo.UnitSystem = 3 Then
-                E = 1 / GeneralInfo.ConvDX ^ 2
+            If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Or MOD_3D_Project.GeneralInfo.UnitSystem = 5 Or MOD_3D_Project.GeneralInfo.UnitSystem = 3 Then
+                E = 1 / MOD_3D_Project.GeneralInfo.ConvDX ^ 2
             Else
-                E = GeneralInfo.ConvE
+                E = MOD_3D_Project.GeneralInfo.ConvE
             End If
             Dim N As Double = E
 
 
             ' The steel member comes from the section, and de and ConcreteId give the encasing
             ' concrete diameter and material.
-            Dim d1 As SteelBeamXml.SteelBeamSection = NonHelicalSections(id).getSteelSection
-            Dim de As Single = NonHelicalSections(id).D
-            Dim Icon As Integer = NonHelicalSections(id).ConcreteId
+            Dim d1 As SteelBeamXml.SteelBeamSection = ModMain.NonHelicalSections(id).getSteelSection
+            Dim de As Single = ModMain.NonHelicalSections(id).D
+            Dim Icon As Integer = ModMain.NonHelicalSections(id).ConcreteId
             materials.Add(New steel01)
             ' Each id is 100000 plus the list count after the add, so ids follow the list
             ' position. If the list starts empty, the ids are 100001, 100002 and 100003.
@@ -351,37 +351,37 @@ Partial Module MOD_PyPile
             materials(materials.Count - 1).id = 100000 + materials.Count
             ' Both steel and concrete are always added before the type switch. Each case then adds
             ' a third material.
-            materials(materials.Count - 1).inputconcrete(Concrete(Icon).Fc * N, 0.002, Concrete(Icon).E * E)
+            materials(materials.Count - 1).inputconcrete(ModMain.Concrete(Icon).Fc * N, 0.002, ModMain.Concrete(Icon).E * E)
 
             Select Case d1.Type
                 Case 1
 
                     materials.Add(New concLiangCir)
                     materials(materials.Count - 1).id = 100000 + materials.Count
-                    materials(materials.Count - 1).inputconfinedConcrete(Concrete(Icon).Fc * N, 0.002, Concrete(Icon).E * E, d1.Fy * N, d1.Type, d1.D * D, d1.tP * D)
+                    materials(materials.Count - 1).inputconfinedConcrete(ModMain.Concrete(Icon).Fc * N, 0.002, ModMain.Concrete(Icon).E * E, d1.Fy * N, d1.Type, d1.D * D, d1.tP * D)
 
                     PileSections.Add(New SteelPipe)
                     ' The materials are picked by offset from the end of the list. Count-3 is the
                     ' steel, Count-1 the confined concrete and Count-2 the unconfined concrete.
                     ' These offsets only hold while exactly three materials are added per call
                     ' before this point.
-                    PileSections(PileSections.Count - 1).inputSteelPipe(materials(materials.Count - 3).id, materials(materials.Count - 1).id, materials(materials.Count - 2).id, (d1.D - 2 * d1.tP) * D, d1.D * D, d1.E * E, de * D, Concrete(Icon).E * E, 0, 0)
+                    PileSections(PileSections.Count - 1).inputSteelPipe(materials(materials.Count - 3).id, materials(materials.Count - 1).id, materials(materials.Count - 2).id, (d1.D - 2 * d1.tP) * D, d1.D * D, d1.E * E, de * D, ModMain.Concrete(Icon).E * E, 0, 0)
                 Case 2
                     materials.Add(New ConcLiangRec)
                     materials(materials.Count - 1).id = 100000 + materials.Count
-                    materials(materials.Count - 1).inputconfinedConcrete(Concrete(Icon).Fc * N, 0.002, Concrete(Icon).E * E, d1.Fy * N, d1.Type, d1.D * D, d1.tP * D)
+                    materials(materials.Count - 1).inputconfinedConcrete(ModMain.Concrete(Icon).Fc * N, 0.002, ModMain.Concrete(Icon).E * E, d1.Fy * N, d1.Type, d1.D * D, d1.tP * D)
 
                     PileSections.Add(New SteelHollowSquare)
-                    PileSections(PileSections.Count - 1).inputSteelHollowSquare(materials(materials.Count - 3).id, materials(materials.Count - 1).id, materials(materials.Count - 2).id, d1.D * D, d1.tP * D, d1.E * E, de * D, Concrete(Icon).E * E, 0, 0)
+                    PileSections(PileSections.Count - 1).inputSteelHollowSquare(materials(materials.Count - 3).id, materials(materials.Count - 1).id, materials(materials.Count - 2).id, d1.D * D, d1.tP * D, d1.E * E, de * D, ModMain.Concrete(Icon).E * E, 0, 0)
                 Case 0
                     materials.Add(New concPopovic)
                     materials(materials.Count - 1).id = 100000 + materials.Count
-                    materials(materials.Count - 1).inputconcrete(Concrete(Icon).Fc * N, 0.002, Concrete(Icon).E * E)
+                    materials(materials.Count - 1).inputconcrete(ModMain.Concrete(Icon).Fc * N, 0.002, ModMain.Concrete(Icon).E * E)
 
                     PileSections.Add(New steelIbeam)
                     ' For a beam, the two concretes are passed in add order. Count-2 is the first
                     ' concPopovic and Count-1 is the second one added just above.
-                    PileSections(PileSections.Count - 1).inputSteelIbeam(materials(materials.Count - 3).id, materials(materials.Count - 2).id, materials(materials.Count - 1).id, d1.bf * D, d1.tf * D, d1.D * D, d1.tw * D, d1.E * E, d1.J, d1.Iyy, de * D, Concrete(Icon).E * E)
+                    PileSections(PileSections.Count - 1).inputSteelIbeam(materials(materials.Count - 3).id, materials(materials.Count - 2).id, materials(materials.Count - 1).id, d1.bf * D, d1.tf * D, d1.D * D, d1.tw * D, d1.E * E, d1.J, d1.Iyy, de * D, ModMain.Concrete(Icon).E * E)
 
             End Select
         End Sub
@@ -391,14 +391,14 @@ Partial Module MOD_PyPile
         ''' SpringTension and SpringComp define the stone column's multilinear material.
         ''' </summary>
         Sub StoneCirSectionNH(pile, id, D, ByRef SpringTension, ByRef SpringComp)
-            Dim A As Double = GeneralInfo.ConvDX ^ 4
-            Dim INER As Double = GeneralInfo.ConvDX ^ 2
-            Dim d11 As Double = GeneralInfo.ConvDX
+            Dim A As Double = MOD_3D_Project.GeneralInfo.ConvDX ^ 4
+            Dim INER As Double = MOD_3D_Project.GeneralInfo.ConvDX ^ 2
+            Dim d11 As Double = MOD_3D_Project.GeneralInfo.ConvDX
             Dim E As Double
-            If GeneralInfo.UnitSystem = 1 Or GeneralInfo.UnitSystem = 5 Or GeneralInfo.UnitSystem = 3 Then
-                E = 1 / GeneralInfo.ConvDX ^ 2
+            If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Or MOD_3D_Project.GeneralInfo.UnitSystem = 5 Or MOD_3D_Project.GeneralInfo.UnitSystem = 3 Then
+                E = 1 / MOD_3D_Project.GeneralInfo.ConvDX ^ 2
             Else
-                E = GeneralInfo.ConvE
+                E = MOD_3D_Project.GeneralInfo.ConvE
             End If
 
             materials.Add(New StoneColumnMultiLinear)
@@ -410,7 +410,7 @@ Partial Module MOD_PyPile
 
             ' The column's elastic modulus is one tenth of Concrete(0).E, converted to project
             ' units, whatever concrete the layer uses.
-            PileSections(PileSections.Count - 1).inputStoneCircular(materials(materials.Count - 1).id, D * d11, 0.1 * Concrete(0).E * E)
+            PileSections(PileSections.Count - 1).inputStoneCircular(materials(materials.Count - 1).id, D * d11, 0.1 * ModMain.Concrete(0).E * E)
 
         End Sub
     End Class

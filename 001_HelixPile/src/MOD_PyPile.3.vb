@@ -15,56 +15,56 @@ Partial Module MOD_PyPile
             Dim i As Integer
 
             'Conversions for the correct analysis
-            I4 = (GeneralInfo.ConvDX ^ 4)
-            A2 = (GeneralInfo.ConvDX ^ 2)
-            L = GeneralInfo.ConvDX
+            I4 = (MOD_3D_Project.GeneralInfo.ConvDX ^ 4)
+            A2 = (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
+            L = MOD_3D_Project.GeneralInfo.ConvDX
             ' Unit systems 1, 3 and 5 derive the stress factor from the length factor as
             ' 1/ConvDX^2, so ConvDX = 10 gives F = 0.01. Other systems use ConvE directly.
-            If GeneralInfo.UnitSystem = 1 Or GeneralInfo.UnitSystem = 5 Or GeneralInfo.UnitSystem = 3 Then
-                F = 1 / (GeneralInfo.ConvDX ^ 2)
+            If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Or MOD_3D_Project.GeneralInfo.UnitSystem = 5 Or MOD_3D_Project.GeneralInfo.UnitSystem = 3 Then
+                F = 1 / (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
             Else
-                F = GeneralInfo.ConvE
+                F = MOD_3D_Project.GeneralInfo.ConvE
             End If
             ' Strengths (Fc, Fy) are scaled by the same factor as the moduli, since both are
             ' stresses.
             Es = F
 
-            Dim D As Single = NonHelicalSections(id).D
-            Dim ConcreId As Integer = NonHelicalSections(id).ConcreteId
-            Dim SteelRebarId As Integer = NonHelicalSections(id).SteelRebarId
-            Dim AlongD As Single = NonHelicalSections(id).Along
-            Dim CoverD As Single = NonHelicalSections(id).hc
-            Dim Nlongs As Single = NonHelicalSections(id).Nlong
+            Dim D As Single = ModMain.NonHelicalSections(id).D
+            Dim ConcreId As Integer = ModMain.NonHelicalSections(id).ConcreteId
+            Dim SteelRebarId As Integer = ModMain.NonHelicalSections(id).SteelRebarId
+            Dim AlongD As Single = ModMain.NonHelicalSections(id).Along
+            Dim CoverD As Single = ModMain.NonHelicalSections(id).hc
+            Dim Nlongs As Single = ModMain.NonHelicalSections(id).Nlong
 
             materials.Add(New steel01)
             ' The id is set after the Add, so with 4 materials already present the new one gets
             ' 100005. Ids stay unique only while the list is appended to and never shrunk.
             materials(materials.Count - 1).id = 100000 + materials.Count
-            materials(materials.Count - 1).inputsteel(RebarSteel(SteelRebarId).Fc * Es, RebarSteel(SteelRebarId).E * F) 'Inputs the selected rebar steel
+            materials(materials.Count - 1).inputsteel(ModMain.RebarSteel(SteelRebarId).Fc * Es, ModMain.RebarSteel(SteelRebarId).E * F) 'Inputs the selected rebar steel
 
             materials.Add(New concPopovic)
             materials(materials.Count - 1).id = 100000 + materials.Count
-            materials(materials.Count - 1).inputconcrete(Concrete(ConcreId).Fc * Es, 0.002, Concrete(ConcreId).E * F) 'Inputs the selected concrete
+            materials(materials.Count - 1).inputconcrete(ModMain.Concrete(ConcreId).Fc * Es, 0.002, ModMain.Concrete(ConcreId).E * F) 'Inputs the selected concrete
 
             materials.Add(New concPopovic)
             materials(materials.Count - 1).id = 100000 + materials.Count
-            materials(materials.Count - 1).inputconcrete(Concrete(ConcreId).Fc * Es, 0.002, Concrete(ConcreId).E * F) 'Inputs the selected concrete
+            materials(materials.Count - 1).inputconcrete(ModMain.Concrete(ConcreId).Fc * Es, 0.002, ModMain.Concrete(ConcreId).E * F) 'Inputs the selected concrete
 
             PileSections.Add(New concreteCirc)
             ' The section takes material ids counted back from the end of the list: the second
             ' concrete, the first concrete, then the rebar steel. The three Adds above must keep
             ' that order and nothing may be added between them.
-            PileSections(PileSections.Count - 1).inputConcreteCircular(materials(materials.Count - 1).id, materials(materials.Count - 2).id, materials(materials.Count - 3).id, D * L, CoverD * L, Nlongs, AlongD * A2, Concrete(ConcreId).E * F)    'Inputs the selected section//CHECKED
+            PileSections(PileSections.Count - 1).inputConcreteCircular(materials(materials.Count - 1).id, materials(materials.Count - 2).id, materials(materials.Count - 3).id, D * L, CoverD * L, Nlongs, AlongD * A2, ModMain.Concrete(ConcreId).E * F)    'Inputs the selected section//CHECKED
 
             ' PileSections.Count - 1 is the section just added, so each beam attaches to it.
             ' materials.Count - 1 is the steel added for that beam just before the call.
-            If NonHelicalSections(id).hasSteelBeams Then
+            If ModMain.NonHelicalSections(id).hasSteelBeams Then
                 ' The loop is 1-based and indexes PositionedBeams(i - 1). An empty list runs zero
                 ' times and adds nothing.
-                For i = 1 To NonHelicalSections(id).PositionedBeams.count
+                For i = 1 To ModMain.NonHelicalSections(id).PositionedBeams.count
 
                     Dim SB As SteelBeamXml.SteelBeamSection
-                    SB = NonHelicalSections(id).PositionedBeams(i - 1).BM
+                    SB = ModMain.NonHelicalSections(id).PositionedBeams(i - 1).BM
 
                     materials.Add(New steel01)
                     materials(materials.Count - 1).id = 100000 + materials.Count
@@ -96,46 +96,46 @@ Partial Module MOD_PyPile
             Dim i As Integer
 
             'Conversions for the correct analysis
-            I4 = (GeneralInfo.ConvDX ^ 4)
-            A2 = (GeneralInfo.ConvDX ^ 2)
-            L = GeneralInfo.ConvDX
-            If GeneralInfo.UnitSystem = 1 Or GeneralInfo.UnitSystem = 5 Or GeneralInfo.UnitSystem = 3 Then
-                F = 1 / (GeneralInfo.ConvDX ^ 2)
+            I4 = (MOD_3D_Project.GeneralInfo.ConvDX ^ 4)
+            A2 = (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
+            L = MOD_3D_Project.GeneralInfo.ConvDX
+            If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Or MOD_3D_Project.GeneralInfo.UnitSystem = 5 Or MOD_3D_Project.GeneralInfo.UnitSystem = 3 Then
+                F = 1 / (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
             Else
-                F = GeneralInfo.ConvE
+                F = MOD_3D_Project.GeneralInfo.ConvE
             End If
             Es = F
 
-            Dim D As Single = NonHelicalSections(id).D
-            Dim ConcreId As Integer = NonHelicalSections(id).ConcreteId
-            Dim SteelRebarId As Integer = NonHelicalSections(id).SteelRebarId
-            Dim AlongD As Single = NonHelicalSections(id).Along
-            Dim CoverD As Single = NonHelicalSections(id).hc
-            Dim Nlongs As Single = NonHelicalSections(id).Nlong
-            Dim D0 As Single = NonHelicalSections(id).D0
+            Dim D As Single = ModMain.NonHelicalSections(id).D
+            Dim ConcreId As Integer = ModMain.NonHelicalSections(id).ConcreteId
+            Dim SteelRebarId As Integer = ModMain.NonHelicalSections(id).SteelRebarId
+            Dim AlongD As Single = ModMain.NonHelicalSections(id).Along
+            Dim CoverD As Single = ModMain.NonHelicalSections(id).hc
+            Dim Nlongs As Single = ModMain.NonHelicalSections(id).Nlong
+            Dim D0 As Single = ModMain.NonHelicalSections(id).D0
 
             materials.Add(New steel01)
             materials(materials.Count - 1).id = 100000 + materials.Count
-            materials(materials.Count - 1).inputsteel(RebarSteel(SteelRebarId).Fc * Es, RebarSteel(SteelRebarId).E * F) 'Inputs the selected rebar steel
+            materials(materials.Count - 1).inputsteel(ModMain.RebarSteel(SteelRebarId).Fc * Es, ModMain.RebarSteel(SteelRebarId).E * F) 'Inputs the selected rebar steel
 
             materials.Add(New concPopovic)
             materials(materials.Count - 1).id = 100000 + materials.Count
-            materials(materials.Count - 1).inputconcrete(Concrete(ConcreId).Fc * Es, 0.002, Concrete(ConcreId).E * F) 'Inputs the selected concrete
+            materials(materials.Count - 1).inputconcrete(ModMain.Concrete(ConcreId).Fc * Es, 0.002, ModMain.Concrete(ConcreId).E * F) 'Inputs the selected concrete
 
             materials.Add(New concPopovic)
             materials(materials.Count - 1).id = 100000 + materials.Count
-            materials(materials.Count - 1).inputconcrete(Concrete(ConcreId).Fc * Es, 0.002, Concrete(ConcreId).E * F) 'Inputs the selected concrete
+            materials(materials.Count - 1).inputconcrete(ModMain.Concrete(ConcreId).Fc * Es, 0.002, ModMain.Concrete(ConcreId).E * F) 'Inputs the selected concrete
 
             PileSections.Add(New ConcreteCirHollow)
             ' Material order is the same as the solid case: second concrete, first concrete, rebar
             ' steel.
-            PileSections(PileSections.Count - 1).inputConcreteCircularHollow(materials(materials.Count - 1).id, materials(materials.Count - 2).id, materials(materials.Count - 3).id, D0 * L, D * L, CoverD * L, Nlongs, AlongD * A2, Concrete(ConcreId).E * F)    'Inputs the selected section//CHECKED
+            PileSections(PileSections.Count - 1).inputConcreteCircularHollow(materials(materials.Count - 1).id, materials(materials.Count - 2).id, materials(materials.Count - 3).id, D0 * L, D * L, CoverD * L, Nlongs, AlongD * A2, ModMain.Concrete(ConcreId).E * F)    'Inputs the selected section//CHECKED
 
-            If NonHelicalSections(id).hasSteelBeams Then
-                For i = 1 To NonHelicalSections(id).PositionedBeams.count
+            If ModMain.NonHelicalSections(id).hasSteelBeams Then
+                For i = 1 To ModMain.NonHelicalSections(id).PositionedBeams.count
 
                     Dim SB As SteelBeamXml.SteelBeamSection
-                    SB = NonHelicalSections(id).PositionedBeams(i - 1).BM
+                    SB = ModMain.NonHelicalSections(id).PositionedBeams(i - 1).BM
 
                     materials.Add(New steel01)
                     materials(materials.Count - 1).id = 100000 + materials.Count
@@ -162,50 +162,50 @@ Partial Module MOD_PyPile
             Dim i As Integer
 
             'Conversions for the correct analysis
-            I4 = (GeneralInfo.ConvDX ^ 4)
-            A2 = (GeneralInfo.ConvDX ^ 2)
-            L = GeneralInfo.ConvDX
-            If GeneralInfo.UnitSystem = 1 Or GeneralInfo.UnitSystem = 5 Or GeneralInfo.UnitSystem = 3 Then
-                F = 1 / (GeneralInfo.ConvDX ^ 2)
+            I4 = (MOD_3D_Project.GeneralInfo.ConvDX ^ 4)
+            A2 = (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
+            L = MOD_3D_Project.GeneralInfo.ConvDX
+            If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Or MOD_3D_Project.GeneralInfo.UnitSystem = 5 Or MOD_3D_Project.GeneralInfo.UnitSystem = 3 Then
+                F = 1 / (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
             Else
-                F = GeneralInfo.ConvE
+                F = MOD_3D_Project.GeneralInfo.ConvE
             End If
             Es = F
 
-            Dim b As Single = NonHelicalSections(id).W
-            Dim d As Single = NonHelicalSections(id).H
-            Dim ConcreId As Integer = NonHelicalSections(id).ConcreteId
-            Dim SteelRebarId As Integer = NonHelicalSections(id).SteelRebarId
-            Dim AlongD As Single = NonHelicalSections(id).hcH
-            Dim CoverD As Single = NonHelicalSections(id).NlongTop
-            Dim NlongsBot As Single = NonHelicalSections(id).NlongBottom
+            Dim b As Single = ModMain.NonHelicalSections(id).W
+            Dim d As Single = ModMain.NonHelicalSections(id).H
+            Dim ConcreId As Integer = ModMain.NonHelicalSections(id).ConcreteId
+            Dim SteelRebarId As Integer = ModMain.NonHelicalSections(id).SteelRebarId
+            Dim AlongD As Single = ModMain.NonHelicalSections(id).hcH
+            Dim CoverD As Single = ModMain.NonHelicalSections(id).NlongTop
+            Dim NlongsBot As Single = ModMain.NonHelicalSections(id).NlongBottom
             ' Bar area from diameter as pi*d^2/4. For example, d = 1 gives about 0.785 before the
             ' area factor A2 is applied.
-            Dim AlongD2 As Single = NonHelicalSections(id).DlongTop ^ 2 * 3.141592653589793 / 4
-            Dim AlongD3 As Single = NonHelicalSections(id).DlongBottom ^ 2 * 3.141592653589793 / 4
+            Dim AlongD2 As Single = ModMain.NonHelicalSections(id).DlongTop ^ 2 * 3.141592653589793 / 4
+            Dim AlongD3 As Single = ModMain.NonHelicalSections(id).DlongBottom ^ 2 * 3.141592653589793 / 4
 
             materials.Add(New steel01)
             materials(materials.Count - 1).id = 100000 + materials.Count
-            materials(materials.Count - 1).inputsteel(RebarSteel(SteelRebarId).Fc * Es, RebarSteel(SteelRebarId).E * F) 'Inputs the selected rebar steel
+            materials(materials.Count - 1).inputsteel(ModMain.RebarSteel(SteelRebarId).Fc * Es, ModMain.RebarSteel(SteelRebarId).E * F) 'Inputs the selected rebar steel
 
             materials.Add(New concPopovic)
             materials(materials.Count - 1).id = 100000 + materials.Count
-            materials(materials.Count - 1).inputconcrete(Concrete(ConcreId).Fc * Es, 0.002, Concrete(ConcreId).E * F) 'Inputs the selected concrete
+            materials(materials.Count - 1).inputconcrete(ModMain.Concrete(ConcreId).Fc * Es, 0.002, ModMain.Concrete(ConcreId).E * F) 'Inputs the selected concrete
 
             materials.Add(New concPopovic)
             materials(materials.Count - 1).id = 100000 + materials.Count
-            materials(materials.Count - 1).inputconcrete(Concrete(ConcreId).Fc * Es, 0.002, Concrete(ConcreId).E * F) 'Inputs the selected concrete
+            materials(materials.Count - 1).inputconcrete(ModMain.Concrete(ConcreId).Fc * Es, 0.002, ModMain.Concrete(ConcreId).E * F) 'Inputs the selected concrete
 
             PileSections.Add(New ConcreteRec)
             ' AlongD is scaled as a length, CoverD is passed as read, the eighth argument is fixed
             ' at 0, and AlongD2 is scaled by A2 as an area.
-            PileSections(PileSections.Count - 1).inputConcreteRectangular(materials(materials.Count - 1).id, materials(materials.Count - 2).id, materials(materials.Count - 3).id, b * L, d * L, AlongD * L, CoverD, 0, AlongD2 * A2, Concrete(ConcreId).E * F)   'Inputs the selected section//CHECKED
+            PileSections(PileSections.Count - 1).inputConcreteRectangular(materials(materials.Count - 1).id, materials(materials.Count - 2).id, materials(materials.Count - 3).id, b * L, d * L, AlongD * L, CoverD, 0, AlongD2 * A2, ModMain.Concrete(ConcreId).E * F)   'Inputs the selected section//CHECKED
 
-            If NonHelicalSections(id).hasSteelBeams Then
-                For i = 1 To NonHelicalSections(id).PositionedBeams.count
+            If ModMain.NonHelicalSections(id).hasSteelBeams Then
+                For i = 1 To ModMain.NonHelicalSections(id).PositionedBeams.count
 
                     Dim SB As SteelBeamXml.SteelBeamSection
-                    SB = NonHelicalSections(id).PositionedBeams(i - 1).BM
+                    SB = ModMain.NonHelicalSections(id).PositionedBeams(i - 1).BM
 
                     materials.Add(New steel01)
                     materials(materials.Count - 1).id = 100000 + materials.Count
@@ -232,45 +232,45 @@ Partial Module MOD_PyPile
             Dim i As Integer
 
             'Conversions for the correct analysis
-            I4 = (GeneralInfo.ConvDX ^ 4)
-            A2 = (GeneralInfo.ConvDX ^ 2)
-            L = GeneralInfo.ConvDX
-            If GeneralInfo.UnitSystem = 1 Or GeneralInfo.UnitSystem = 5 Or GeneralInfo.UnitSystem = 3 Then
-                F = 1 / (GeneralInfo.ConvDX ^ 2)
+            I4 = (MOD_3D_Project.GeneralInfo.ConvDX ^ 4)
+            A2 = (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
+            L = MOD_3D_Project.GeneralInfo.ConvDX
+            If MOD_3D_Project.GeneralInfo.UnitSystem = 1 Or MOD_3D_Project.GeneralInfo.UnitSystem = 5 Or MOD_3D_Project.GeneralInfo.UnitSystem = 3 Then
+                F = 1 / (MOD_3D_Project.GeneralInfo.ConvDX ^ 2)
             Else
-                F = GeneralInfo.ConvE
+                F = MOD_3D_Project.GeneralInfo.ConvE
             End If
             Es = F
 
-            Dim D As Single = NonHelicalSections(id).D
-            Dim ConcreId As Integer = NonHelicalSections(id).ConcreteId
-            Dim SteelRebarId As Integer = NonHelicalSections(id).SteelRebarId
-            Dim AlongD As Single = NonHelicalSections(id).Along
-            Dim CoverD As Single = NonHelicalSections(id).hc
-            Dim Nlongs As Single = NonHelicalSections(id).Nlong
+            Dim D As Single = ModMain.NonHelicalSections(id).D
+            Dim ConcreId As Integer = ModMain.NonHelicalSections(id).ConcreteId
+            Dim SteelRebarId As Integer = ModMain.NonHelicalSections(id).SteelRebarId
+            Dim AlongD As Single = ModMain.NonHelicalSections(id).Along
+            Dim CoverD As Single = ModMain.NonHelicalSections(id).hc
+            Dim Nlongs As Single = ModMain.NonHelicalSections(id).Nlong
 
             materials.Add(New steel01)
             materials(materials.Count - 1).id = 100000 + materials.Count
-            materials(materials.Count - 1).inputsteel(RebarSteel(SteelRebarId).Fc * Es, RebarSteel(SteelRebarId).E * F) 'Inputs the selected rebar steel
+            materials(materials.Count - 1).inputsteel(ModMain.RebarSteel(SteelRebarId).Fc * Es, ModMain.RebarSteel(SteelRebarId).E * F) 'Inputs the selected rebar steel
 
             materials.Add(New concPopovic)
             materials(materials.Count - 1).id = 100000 + materials.Count
-            materials(materials.Count - 1).inputconcrete(Concrete(ConcreId).Fc * Es, 0.002, Concrete(ConcreId).E * F) 'Inputs the selected concrete
+            materials(materials.Count - 1).inputconcrete(ModMain.Concrete(ConcreId).Fc * Es, 0.002, ModMain.Concrete(ConcreId).E * F) 'Inputs the selected concrete
 
             materials.Add(New concPopovic)
             materials(materials.Count - 1).id = 100000 + materials.Count
-            materials(materials.Count - 1).inputconcrete(Concrete(ConcreId).Fc * Es, 0.002, Concrete(ConcreId).E * F) 'Inputs the selected concrete
+            materials(materials.Count - 1).inputconcrete(ModMain.Concrete(ConcreId).Fc * Es, 0.002, ModMain.Concrete(ConcreId).E * F) 'Inputs the selected concrete
 
             PileSections.Add(New concreteCirc)
             ' Material order is the same as the circular case: second concrete, first concrete,
             ' rebar steel.
-            PileSections(PileSections.Count - 1).inputConcreteCircular(materials(materials.Count - 1).id, materials(materials.Count - 2).id, materials(materials.Count - 3).id, D * L, CoverD * L, Nlongs, AlongD * A2, Concrete(ConcreId).E * F)    'Inputs the selected section//CHECKED
+            PileSections(PileSections.Count - 1).inputConcreteCircular(materials(materials.Count - 1).id, materials(materials.Count - 2).id, materials(materials.Count - 3).id, D * L, CoverD * L, Nlongs, AlongD * A2, ModMain.Concrete(ConcreId).E * F)    'Inputs the selected section//CHECKED
 
-            If NonHelicalSections(id).hasSteelBeams Then
-                For i = 1 To NonHelicalSections(id).PositionedBeams.count
+            If ModMain.NonHelicalSections(id).hasSteelBeams Then
+                For i = 1 To ModMain.NonHelicalSections(id).PositionedBeams.count
 
                     Dim SB As SteelBeamXml.SteelBeamSection
-                    SB = NonHelicalSections(id).PositionedBeams(i - 1).BM
+                    SB = ModMain.NonHelicalSections(id).PositionedBeams(i - 1).BM
 
                     materials.Add(New steel01)
                     materials(materials.Count - 1).id = 100000 + materials.Count

@@ -89,11 +89,11 @@ Module MOD_StoneColumnAnalyzer
             STRP.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
             Dim iP As Integer = 1
             Dim CC As New StoneColumnCalculator.StoneColumn
-            CC = Project3D.StoneColumnSections(STRP.NHsectionID(iP))
+            CC = MOD_3D_Project.Project3D.StoneColumnSections(STRP.NHsectionID(iP))
             STRP.PYpileSTR.Add(ColumnSettlementForStressPoint(MyN, STRP, CC, iP, alphaE, MyI, MaxStress, MySoils))
             For iP = 1 To STRP.Z.GetUpperBound(0)
                 Dim ccS As New StoneColumnCalculator.StoneColumn
-                ccS = Project3D.StoneColumnSections(STRP.NHsectionID(iP))
+                ccS = MOD_3D_Project.Project3D.StoneColumnSections(STRP.NHsectionID(iP))
                 ccS.D = STRP.D_Shaft(iP)
                 STRP.PYpileSTR.Add(ColumnSettlementForStressPoint(MyN, STRP, ccS, iP, alphaE, MyI, MaxStress, MySoils))
             Next iP
@@ -105,11 +105,11 @@ Module MOD_StoneColumnAnalyzer
             STRP.PYpileSTR = New List(Of MOD_HelicalPileResults.PYresponse)
             Dim iP As Integer = 1
             Dim CC As New StoneColumnCalculator.StoneColumn
-            CC = Project3D.StoneColumnSections(STRP.NHsectionID(iP))
+            CC = MOD_3D_Project.Project3D.StoneColumnSections(STRP.NHsectionID(iP))
             STRP.PYpileSTR.Add(ColumnSettlementForStressPointRadialIncrease(MyN, STRP, CC, iP, alphaE, MyI, MaxStress, MySoils))
             For iP = 1 To STRP.Z.GetUpperBound(0)
                 Dim ccS As New StoneColumnCalculator.StoneColumn
-                ccS = Project3D.StoneColumnSections(STRP.NHsectionID(iP))
+                ccS = MOD_3D_Project.Project3D.StoneColumnSections(STRP.NHsectionID(iP))
                 ccS.D = STRP.D_Shaft(iP)
                 STRP.PYpileSTR.Add(ColumnSettlementForStressPointRadialIncrease(MyN, STRP, ccS, iP, alphaE, MyI, MaxStress, MySoils))
             Next iP
@@ -127,8 +127,8 @@ Module MOD_StoneColumnAnalyzer
             Dim DrC As Double = c.D / 2
             Dim MySoil As Double = 1
             Dim MySand As MODsoils.Soil = MySoils(c.MyZone.GetSoilIndexAtStage(MyN, MySoil))
-            Dim ka As Double = Rankine_Ka(MySand.FR)
-            Dim Ko As Double = Ko_nOCR(MySL)
+            Dim ka As Double = MODsoils.Rankine_Ka(MySand.FR)
+            Dim Ko As Double = MODsoils.Ko_nOCR(MySL)
             Dim KoSTAR As Double = Ko
             Dim latStress As Double = 0
             py.P = New Double(CInt(ColumnSegmentNumberOfIncrements)) {}
@@ -150,7 +150,7 @@ Module MOD_StoneColumnAnalyzer
             Dim dsVOC As Double = 0
             Dim dsVoS As Double = 0
             Dim SvOS As Double = STRP.SVeff(iP) - STRP.SVeff(0)
-            Dim J As Double = ReturnStoneColumnJ(c, Project3D)
+            Dim J As Double = ReturnStoneColumnJ(c, MOD_3D_Project.Project3D)
             Dim dsv As Double = 0.1
             Dim dpatY0 As Double = 0.005
             Dim dpatY As Double = 0
@@ -316,8 +316,8 @@ Module MOD_StoneColumnAnalyzer
             Dim DrC As Double = c.D / 2
             Dim MySoil As Double = 1
             Dim MySand As MODsoils.Soil = MySoils(c.MyZone.GetSoilIndexAtStage(MyN, MySoil))
-            Dim ka As Double = Rankine_Ka(MySand.FR)
-            Dim Ko As Double = Ko_nOCR(MySL)
+            Dim ka As Double = MODsoils.Rankine_Ka(MySand.FR)
+            Dim Ko As Double = MODsoils.Ko_nOCR(MySL)
 
             Dim dH As Double = 0
             Dim nZ As Integer = STRP.Z.GetUpperBound(0)
@@ -331,7 +331,7 @@ Module MOD_StoneColumnAnalyzer
             Dim dsVOC As Double = 0
             Dim SVoc As Double = STRP.SVeff(iP)
             Dim SvOS As Double = STRP.SVeff(0)
-            Dim J As Double = ReturnStoneColumnJ(c, Project3D)
+            Dim J As Double = ReturnStoneColumnJ(c, MOD_3D_Project.Project3D)
             Dim OcrAreaC As Double = Math.PI * DrC ^ 2
 
             'Stone Column Values 
@@ -356,7 +356,7 @@ Module MOD_StoneColumnAnalyzer
                     Exit For
                 End If
             Next
-            Dim Kp As Double = Rankine_Kp(MySL.FR)
+            Dim Kp As Double = MODsoils.Rankine_Kp(MySL.FR)
             ' Passive resistance net of the at-rest stress, plus the cohesion term 2c√Kp.
             Dim PBULT As Double = SoS * (Kp - Ko) + 2 * STRP.c(iP) * Math.Sqrt(Kp)
             Dim ERef As Double = ReturnERef(MySL, STRP.SVeff(iP), Ko * STRP.SVeff(iP), MyI) * MySL.rEur

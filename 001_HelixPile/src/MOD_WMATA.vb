@@ -19,7 +19,7 @@ Module MOD_WMATA
         ''' 0 casts the search ray at 135 degrees, otherwise at 45 degrees.
         ''' </summary>
         Public Shared Function FindMaxElevationWithinInfluenceLine(ByRef MyN As Integer, ByRef ST As MOD_StageClass.Stage, ByRef MyW As WallResults, ByRef DR_SIDE As Integer, ByRef MyI As ProjectInfoHelper.ProjectInfo2, ByRef MaxH As Double, ByRef xLIM1 As Double, ByRef P3 As Project3D_Deep) As Double
-            Dim Ysur As Double = Y_Surface(MyW.x, ST)
+            Dim Ysur As Double = ModMain.Y_Surface(MyW.x, ST)
             ' Clamping to the surface keeps MaxH at zero, never negative, when the wall bottom
             ' lies above ground.
             Dim zB = Math.Min(MyW.ReturnBottom, Ysur)
@@ -28,14 +28,14 @@ Module MOD_WMATA
             Dim betaNotUsed As Double
             Dim constantSlope As Boolean
             If DR_SIDE <= 0 Then
-                constantSlope = SingleStageSurfaceAlpha(betaNotUsed, ST, True)
+                constantSlope = ModMain.SingleStageSurfaceAlpha(betaNotUsed, ST, True)
             Else
-                constantSlope = SingleStageSurfaceAlpha(betaNotUsed, ST, False)
+                constantSlope = ModMain.SingleStageSurfaceAlpha(betaNotUsed, ST, False)
             End If
 
 
-            Dim InterSections As New List(Of NODE)
-            Dim TEMPNODE As NODE
+            Dim InterSections As New List(Of NodeTools.NODE)
+            Dim TEMPNODE As NodeTools.NODE
             Dim AngleVector1 As Double
 
             'I place it two feet below to determine if it is within bearing capacity line
@@ -93,7 +93,7 @@ Module MOD_WMATA
 
                 ' The surface is re-read at the zone limit, so MaxH below is measured from that
                 ' elevation rather than from the wall.
-                Ysur = Y_Surface(MyN, xLIM1, ST)
+                Ysur = ModMain.Y_Surface(MyN, xLIM1, ST)
                 For ii = iTemp To 0 Step -1
                     If ST.SurfaceL(ii).X >= xLIM1 Then
                         Ysur = Math.Max(Ysur, ST.SurfaceL(ii).X)
@@ -109,7 +109,7 @@ Module MOD_WMATA
                 AngleVector1 = 45 * Math.PI / 180
                 InterSections = VectorSurfaceLineIntersect(TEMPNODE, AngleVector1, ST.SurfaceL, False)
                 If InterSections.Count > 0 Then xLIM1 = InterSections(0).X
-                Ysur = Y_Surface(MyN, xLIM1, ST)
+                Ysur = ModMain.Y_Surface(MyN, xLIM1, ST)
                 For ii = 0 To 1 Step -1
                     If ST.SurfaceL(ii).X <= xLIM1 Then
                         Ysur = Math.Max(Ysur, ST.SurfaceL(ii).X)
@@ -135,7 +135,7 @@ Module MOD_WMATA
             Dim LLmin, LLmax As Double
             Dim LL As Double
 
-            Dim YSUR As Double = Y_Surface(MyW.x, ST)
+            Dim YSUR As Double = ModMain.Y_Surface(MyW.x, ST)
             Dim HP As Double = Math.Max(YSUR - MyW.ReturnBottom, 0.0)
             Dim ELSURP As Double
             Dim Z5, Z6 As Double ' end section
@@ -365,7 +365,7 @@ Module MOD_WMATA
             Dim YLIM1 As Double
             A3 = SetInflunceZoneAsSlidingSurface(MyN, ST, MyW, DR_SIDE, DS, YLIM1, P3)
             ' DQy is the footing load inside the slice, already multiplied by LF.
-            Dim DQy As Double = LF * P_FootingWithinSlice(F, MyN, y3Dmin, y3Dmax, A3.Slices(0).Xs1, A3.Slices(0).Xs2, DS, A3.Slices(0).Zs1, A3.Slices(0).Zs2, P3)
+            Dim DQy As Double = LF * MOD_Footings.P_FootingWithinSlice(F, MyN, y3Dmin, y3Dmax, A3.Slices(0).Xs1, A3.Slices(0).Xs2, DS, A3.Slices(0).Zs1, A3.Slices(0).Zs2, P3)
 
             If DQy = 0.0 Then Exit Sub
 
@@ -420,19 +420,19 @@ Module MOD_WMATA
 
             If DR_SIDE <= 0 Then
                 A3.Slices(0).Xs1 = xmax
-                A3.Slices(0).Zs1 = Y_Surface(MyN, xmax, ST)
+                A3.Slices(0).Zs1 = ModMain.Y_Surface(MyN, xmax, ST)
                 Dim ITOP As Integer = ST.SurfaceL.GetUpperBound(0)
                 A3.Slices(0).Xs2 = MyW.x
                 A3.Slices(0).ZT1 = A3.Slices(0).Zs1
-                A3.Slices(0).ZT2 = Y_Surface(MyN, MyW.x, ST)
-                A3.Slices(0).Zs2 = Y_Surface(MyN, MyW.x, ST) - DelSlice
+                A3.Slices(0).ZT2 = ModMain.Y_Surface(MyN, MyW.x, ST)
+                A3.Slices(0).Zs2 = ModMain.Y_Surface(MyN, MyW.x, ST) - DelSlice
             Else
                 A3.Slices(0).Xs2 = xmax
-                A3.Slices(0).Zs2 = Y_Surface(MyN, xmax, ST)
+                A3.Slices(0).Zs2 = ModMain.Y_Surface(MyN, xmax, ST)
                 A3.Slices(0).ZT2 = A3.Slices(0).Zs2
                 A3.Slices(0).Xs1 = MyW.x
-                A3.Slices(0).ZT1 = Y_Surface(MyN, MyW.x, ST)
-                A3.Slices(0).Zs1 = Y_Surface(MyN, MyW.x, ST) - DelSlice
+                A3.Slices(0).ZT1 = ModMain.Y_Surface(MyN, MyW.x, ST)
+                A3.Slices(0).Zs1 = ModMain.Y_Surface(MyN, MyW.x, ST) - DelSlice
             End If
             XlimSearch = xmax
             Return A3

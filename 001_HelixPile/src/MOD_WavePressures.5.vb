@@ -22,7 +22,7 @@ Partial Module MOD_WavePressures
             If MyDesignMethod = 0 Then Exit Sub
 
 
-            Dim ST As Stage = DS.Stages(MyN)
+            Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
             Dim ANG As Double = AngleWaveDEG
             Dim SIDE2 As Integer = Me.Side
             ' Side 2 always reads the footing extremes along 180 degrees, whatever AngleWaveDEG
@@ -33,8 +33,8 @@ Partial Module MOD_WavePressures
             ' PTS(0) is treated as the toe and PTS(1) as the heel, so the list needs at least two
             ' points.
             Dim PTS As List(Of SlabReinforcement.SlabPoint) = FT.ReturnMinMaxPTSatVector(ANG)
-            Dim YTOE As Double = Y_Surface(MyN, PTS(0).X, DS.Stages(MyN))
-            Dim YHEEL As Double = Y_Surface(MyN, PTS(1).X, DS.Stages(MyN))
+            Dim YTOE As Double = ModMain.Y_Surface(MyN, PTS(0).X, DS.Stages(MyN))
+            Dim YHEEL As Double = ModMain.Y_Surface(MyN, PTS(1).X, DS.Stages(MyN))
             ELBOT = YTOE
             'since beta angle is relative to the high water table surface this is where 
             'we measure the depth "d".
@@ -115,11 +115,11 @@ Partial Module MOD_WavePressures
                     End If
                     MyXML.Add_SimpleEqual("x", "far", Math.Round(X_far, 3), DS.ProjectInfo.UnitL & " at far distance (2.5 times wave length)")
                     MyXML.Add_SimpleEqual("x", "front", Math.Round(X_front, 3), DS.ProjectInfo.UnitL & " at front berm if present (5 times wave length)")
-                    Dim EL_grnd As Double = Y_Surface(MyN, X_far, DS)
+                    Dim EL_grnd As Double = ModMain.Y_Surface(MyN, X_far, DS)
                     MyXML.Add_SimpleEqual("EL", "ground.far", Math.Round(EL_grnd, 3), DS.ProjectInfo.UnitL & " at xfar")
                     Dim D_surface_far As Double = d
                     D_surface_far = ELW - EL_grnd
-                    Dim EL_grnd_FRONT As Double = Y_Surface(MyN, X_front, DS)
+                    Dim EL_grnd_FRONT As Double = ModMain.Y_Surface(MyN, X_front, DS)
                     Dim d_front As Double = ELW - EL_grnd_FRONT
 
                     MyXML.Add_TwoParameterSubtract("h", "b", "EL", "w", "EL", "ground.far",

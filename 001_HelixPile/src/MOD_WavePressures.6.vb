@@ -28,7 +28,7 @@ Partial Module MOD_WavePressures
                 HtFar = Math.Min(HtFar, ST.SurfaceL(ST.SurfaceL.GetUpperBound(0)).X)
             End If
 
-            Dim eGR As Double = Y_Surface(MyN, HtFar, DS)
+            Dim eGR As Double = ModMain.Y_Surface(MyN, HtFar, DS)
             Dim dWatfar As Double = d_water
             ' This depth is taken at the far point, not at the wall. It is the depth Return_ho
             ' receives. Return_po only gets the wall depth d_water.
@@ -115,7 +115,7 @@ Partial Module MOD_WavePressures
                 xWall = Math.Min(xWall, ST.GetRightXLimit())
             End If
 
-            Dim eGR As Double = Y_Surface(xWall, ST)
+            Dim eGR As Double = ModMain.Y_Surface(xWall, ST)
             Dim dWatfar As Double = d_water
             dWatfar = ELW - eGR
 
@@ -238,7 +238,7 @@ Partial Module MOD_WavePressures
             Select Case MySide
                 Case -1
                     Dim UB As Integer = ST.SurfaceL.GetUpperBound(0)
-                    Dim Yfoot As Double = Y_Surface(MyN, xFT, ST)
+                    Dim Yfoot As Double = ModMain.Y_Surface(MyN, xFT, ST)
                     HTop = xFT - ST.SurfaceL(0).X
                     Dim i As Integer
                     For i = UB - 1 To 0 Step -1
@@ -253,7 +253,7 @@ Partial Module MOD_WavePressures
 
                 Case Else
                     Dim UB As Integer = ST.SurfaceL.GetUpperBound(0)
-                    Dim Yfoot As Double = Y_Surface(MyN, xFT, ST)
+                    Dim Yfoot As Double = ModMain.Y_Surface(MyN, xFT, ST)
                     HTop = ST.SurfaceL(UB).X - xFT
                     Dim i As Integer
                     ' Both end vertices are skipped. If no vertex qualifies, the width runs to the
@@ -279,9 +279,9 @@ Partial Module MOD_WavePressures
 
             ' Zero counts as the left side here, as in the other beach-fill methods.
             If MySide <= 0 Then
-                UseFixedBase = SingleStageSurfaceAlpha(BermALPHA, ST, True)
+                UseFixedBase = ModMain.SingleStageSurfaceAlpha(BermALPHA, ST, True)
             Else
-                UseFixedBase = SingleStageSurfaceAlpha(BermALPHA, ST, False)
+                UseFixedBase = ModMain.SingleStageSurfaceAlpha(BermALPHA, ST, False)
             End If
 
             ' Alpha is rounded to two decimals, so any slope under 0.005 counts as flat here.
@@ -297,7 +297,7 @@ Partial Module MOD_WavePressures
             End If
 
             'dynamic selection for beach
-            Dim yFt As Double = Y_Surface(MyN, xFT, ST)
+            Dim yFt As Double = ModMain.Y_Surface(MyN, xFT, ST)
             Dim yTOe As Double
             Xtoe = xFT
 
@@ -338,7 +338,7 @@ Partial Module MOD_WavePressures
             If MyI.UnitSystem = 1 Then L1 = 1
 
             Dim MyT As New List(Of GraphDrawing2.DataPoint)
-            Dim yFt As Double = Y_Surface(xFT, ST)
+            Dim yFt As Double = ModMain.Y_Surface(xFT, ST)
             Dim NST As Integer
             Dim i As Integer
 

@@ -15,9 +15,9 @@ Partial Module MOD_WavePressures
             ' -1 means overtopping is not requested, and nothing is written to the report.
             If EuroTopEquation <= 0 Then Return -1
             MyXML.Add_SimpleText("Calculate water overtopping flow rates:")
-            Dim ST As Stage = DS.Stages(MyN)
+            Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
             Dim EL_WALL_TOP As Double = Wres.RES.Top
-            Dim Y_TOP As Double = Y_Surface(Wres.DXmax, ST)
+            Dim Y_TOP As Double = ModMain.Y_Surface(Wres.DXmax, ST)
             ' Depth from the water level to the surface at the wall's maximum X. For example, ELW
             ' 3.0 with the surface at -1.5 gives 4.5.
             Dim HWall As Double = ELW - Y_TOP
@@ -40,7 +40,7 @@ Partial Module MOD_WavePressures
             MyXML.Add_FractionTwoByOne("B", "eq", "B", "b.base", "", "B", "b.top", "", "2", "", "", Math.Round(BwidthAvr, 3), DS.ProjectInfo.UnitL & " average berm widht")
             ' Water depth over the surface at the BTOP position, used as the depth in the later
             ' ratios.
-            Dim D As Double = ELW - Y_Surface(BTOP, ST)
+            Dim D As Double = ELW - ModMain.Y_Surface(BTOP, ST)
             Dim LWAV As Double = ReturnWaveLength(WaveLengthMethod, DS.ProjectInfo, MyXML)
             ' Wave steepness. For example, Hmo 1.5 over a wavelength of 30 gives 0.05.
             Dim S As Double = Hmo / LWAV
@@ -60,9 +60,9 @@ Partial Module MOD_WavePressures
                     Dim IsIrregularBerm As Boolean
                     ' The side sign selects which flag is passed to the surface angle routine.
                     If MySIDE > 0 Then
-                        IsIrregularBerm = SingleStageSurfaceAlpha(FSAngle, ST, False)
+                        IsIrregularBerm = ModMain.SingleStageSurfaceAlpha(FSAngle, ST, False)
                     Else
-                        IsIrregularBerm = SingleStageSurfaceAlpha(FSAngle, ST, True)
+                        IsIrregularBerm = ModMain.SingleStageSurfaceAlpha(FSAngle, ST, True)
                     End If
                     If IsIrregularBerm = True Then
                         MyXML.Add_SimpleEqual(GREEK_ALPHA, "surface", Math.Round(DEG(FSAngle), 2), "deg single surface angle")
@@ -229,8 +229,8 @@ Partial Module MOD_WavePressures
         ' /// DesignMethod_Blackmore = waves are classified as broken.
         ' /// -1 = PROVERBS does not have an applicable method.</returns>
         Public Function PROVERBS_METHOD(ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection, ByRef FT As MOD_Footings.Footing, ByRef ELW As Double, ByRef EL_SUR As Double, ByRef MyXML As FormulaFormatting.FractionBuilder, ByRef MySIDE As Integer, ByRef PTFT As List(Of SlabReinforcement.SlabPoint)) As Integer
-            Dim ST As Stage = DS.Stages(MyN)
-            Dim Y_FT As Double = Y_Surface(FT.x, ST)
+            Dim ST As MOD_StageClass.Stage = DS.Stages(MyN)
+            Dim Y_FT As Double = ModMain.Y_Surface(FT.x, ST)
             ' A footing surface above the water level has no wave case.
             If ELW - Y_FT < 0 Then Return -1
 
@@ -250,7 +250,7 @@ Partial Module MOD_WavePressures
             Dim HWall As Double = Return_BermHeightAndBaseWidth(ST, MySIDE, BTOP, B, HB, DS.ProjectInfo, MyN, X_WALL)
             Dim BwidthAvr As Double = 0.5 * (HB + BTOP)
             ' Water depth at the B position, used as the reference depth for both ratios.
-            Dim DT As Double = ELW - Y_SurfaceGeneral(MyN, B, DS)
+            Dim DT As Double = ELW - ModMain.Y_SurfaceGeneral(MyN, B, DS)
             MyXML.Add_SimpleEqual("h", "sw", Math.Round(DT, 3), DS.ProjectInfo.UnitL & " water depth at base of berm")
             MyXML.Add_SimpleEqual("h", "b", Math.Round(HWall, 3), DS.ProjectInfo.UnitL & " berm height")
             MyXML.Add_SimpleEqual("H", "si", Math.Round(Hsi, 3), DS.ProjectInfo.UnitL & " incident significant wave height at toe of structure")

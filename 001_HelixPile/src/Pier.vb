@@ -484,7 +484,7 @@ Friend Class Pier
             For n = 0 To capbeam.FEM_Nodes.Count - 1
                 ' A bent is linked only to a cap beam FEM node within 1e-8 of its top node. The
                 ' first match wins, and a bent with no match gets no link and no warning.
-                If BRAISnodeDistance(capbeam.FEM_Nodes(n), Bents(k).Nodes(0)) < 0.00000001 Then
+                If BRAISnodeFunctions.BRAISnodeDistance(capbeam.FEM_Nodes(n), Bents(k).Nodes(0)) < 0.00000001 Then
                     PrintLine(1, " rigidLink beam " & capbeam.FEM_Nodes(n).id & "  " & Bents(k).Nodes(0).id)
                     Exit For
                 End If
@@ -672,7 +672,7 @@ Friend Class Pier
 
                 ' Deformed piles are shown only when the deformed mesh is visible and the design
                 ' section has been calculated; otherwise deformationscale stays 0.
-                Dim IsCalculated As Boolean = SlabDeformedMeshIsVisible And DesignSections(currentDS).IsCalculated
+                Dim IsCalculated As Boolean = SlabDeformedMeshIsVisible And MOD_3D_Project.DesignSections(currentDS).IsCalculated
                 Dim deformationscale As Double
                 If SlabDeformedMeshIsVisible Then
                     ' CapMeshResults must already hold an entry for currentstg.
@@ -737,7 +737,7 @@ Friend Class Pier
                 .renderpilegraphics()
 
                 ' Result plots need cap results and a calculated design section.
-                If .CapMeshResults.Count And DesignSections(currentDS).IsCalculated Then
+                If .CapMeshResults.Count And MOD_3D_Project.DesignSections(currentDS).IsCalculated Then
                     For k = 0 To .Piles.Count - 1
                         With .Piles(k).MyPile
 
@@ -760,7 +760,7 @@ Friend Class Pier
         Dim nDS As Integer = ModMain.nDesignSection
         ' Stage and boring come from ModMain.nDesignSection, whatever design section the caller is
         ' drawing.
-        Dim stg As Integer = DesignSections(nDS).StageCur
+        Dim stg As Integer = MOD_3D_Project.DesignSections(nDS).StageCur
 
         For index As Integer = 0 To Bentfoundations.Count - 1
             With Bentfoundations(index)
@@ -795,7 +795,7 @@ Friend Class Pier
                 Dim RotationB As Double = 0 * Math.Sqrt(camera.x ^ 2 + camera.y ^ 2 + camera.z ^ 2)
 
                 ' One boring, taken at x = 0, serves every footing of the pier.
-                Dim Boring As BoringHelpers.Boring = DesignSections(nDS).BoringAtX(0, stg, MOD_3D_Project.Project3D.Soils)
+                Dim Boring As BoringHelpers.Boring = MOD_3D_Project.DesignSections(nDS).BoringAtX(0, stg, MOD_3D_Project.Project3D.Soils)
 
                 ' Boring layers are 1-based, from 1 to Nlayers.
                 For index1 As Integer = 1 To Boring.Nlayers

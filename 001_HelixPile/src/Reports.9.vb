@@ -17,12 +17,12 @@ Partial Module Reports
         Public Shared Function Helicals() As XtraReport
             Dim REP1 As New XtraReportBuilder()
             Try
-                Dim nHel As Integer = HelicalAnchors.GetUpperBound(0)
+                Dim nHel As Integer = ModMain.HelicalAnchors.GetUpperBound(0)
                 Dim usedAnchors() As Integer
                 ' UsedHelicals fills usedAnchors with indices into HelicalAnchors. A False result
                 ' throws into the Catch below, so the caller gets Nothing and not a partial
                 ' report.
-                If Not HelicalAnchors(0).UsedHelicals(MOD_3D_Project.DesignSections(), usedAnchors) Then Throw New Exception
+                If Not ModMain.HelicalAnchors(0).UsedHelicals(MOD_3D_Project.DesignSections(), usedAnchors) Then Throw New Exception
                 With REP1.addLine(SECTION_TITLE_LEFT, 600, ReportContent.getBlock("Helical", "title"), SECTION_TITLE_FONT)
                     .Borders = DevExpress.XtraPrinting.BorderSide.Bottom : .BorderWidth = 2
                 End With
@@ -51,43 +51,43 @@ Partial Module Reports
                 For i = 0 To nHel
                     ' The label keeps the index into HelicalAnchors, so a row can be matched to
                     ' its anchor, e.g. "4: name".
-                    TABLE(0, i + 2) = CStr(usedAnchors(i)) & ": " & HelicalAnchors(usedAnchors(i)).Name
-                    TABLE(1, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).Fy, 2).ToString
-                    TABLE(2, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).Fu, 2).ToString
-                    TABLE(3, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).Dp, 2).ToString
-                    TABLE(4, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).Tp, 2).ToString
+                    TABLE(0, i + 2) = CStr(usedAnchors(i)) & ": " & ModMain.HelicalAnchors(usedAnchors(i)).Name
+                    TABLE(1, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).Fy, 2).ToString
+                    TABLE(2, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).Fu, 2).ToString
+                    TABLE(3, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).Dp, 2).ToString
+                    TABLE(4, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).Tp, 2).ToString
                     ' For pipe sections the tP value written just above is replaced by N/A.
-                    If HelicalAnchors(usedAnchors(i)).SectionType = AnchorSectionType.Pipe Then TABLE(4, i + 2) = "N/A"
-                    TABLE(5, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).A, 2).ToString
-                    TABLE(6, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).I, 2).ToString
-                    TABLE(7, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).Sxx, 2).ToString
-                    TABLE(8, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).Zxx, 1).ToString
-                    TABLE(9, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).J, 1).ToString
-                    TABLE(10, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).r, 2).ToString
-                    TABLE(11, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).Ty, 2).ToString
-                    TABLE(12, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).Tplastic, 2).ToString
-                    TABLE(13, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).Qshaft, 1).ToString
-                    TABLE(14, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).QuT, 1).ToString
-                    If HelicalAnchors(usedAnchors(i)).HasMechanicalConnection Then
+                    If ModMain.HelicalAnchors(usedAnchors(i)).SectionType = AnchorSectionType.Pipe Then TABLE(4, i + 2) = "N/A"
+                    TABLE(5, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).A, 2).ToString
+                    TABLE(6, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).I, 2).ToString
+                    TABLE(7, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).Sxx, 2).ToString
+                    TABLE(8, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).Zxx, 1).ToString
+                    TABLE(9, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).J, 1).ToString
+                    TABLE(10, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).r, 2).ToString
+                    TABLE(11, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).Ty, 2).ToString
+                    TABLE(12, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).Tplastic, 2).ToString
+                    TABLE(13, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).Qshaft, 1).ToString
+                    TABLE(14, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).QuT, 1).ToString
+                    If ModMain.HelicalAnchors(usedAnchors(i)).HasMechanicalConnection Then
                         ' With a mechanical connection, Qult is the lesser of the two capacities.
                         ' For example, QuT = 120 and QyMechanical = 95 prints 95.
-                        TABLE(14, i + 2) = Math.Round(Math.Min(HelicalAnchors(usedAnchors(i)).QuT, HelicalAnchors(usedAnchors(i)).QyMechanical), 1).ToString
+                        TABLE(14, i + 2) = Math.Round(Math.Min(ModMain.HelicalAnchors(usedAnchors(i)).QuT, ModMain.HelicalAnchors(usedAnchors(i)).QyMechanical), 1).ToString
                     End If
-                    TABLE(15, i + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).Nhelix, 1).ToString
+                    TABLE(15, i + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).Nhelix, 1).ToString
                 Next
                 Call REP1.addTable(0, Widths, TABLE, DevExpress.XtraPrinting.BorderSide.All Or DevExpress.XtraPrinting.BorderSide.Left Or DevExpress.XtraPrinting.BorderSide.Right, TABLE_FONT, 2, True)
                 Dim PlateNo As Integer
                 Widths = New Integer() {60, 60, 60, 60, 60}
                 For i = 0 To nHel
-                    If HelicalAnchors(usedAnchors(i)).UseDifferentPlates Then
-                        Call REP1.addLine(0, "Helical anchor: " & HelicalAnchors(usedAnchors(i)).Name & ", uses different plate sizes.", SECTION_TEXT_FONT)
+                    If ModMain.HelicalAnchors(usedAnchors(i)).UseDifferentPlates Then
+                        Call REP1.addLine(0, "Helical anchor: " & ModMain.HelicalAnchors(usedAnchors(i)).Name & ", uses different plate sizes.", SECTION_TEXT_FONT)
                         ' Only anchors with different plate sizes list every plate, from 0 to the
                         ' upper bound of MyPlates.
-                        PlateNo = HelicalAnchors(usedAnchors(i)).MyPlates.GetUpperBound(0)
+                        PlateNo = ModMain.HelicalAnchors(usedAnchors(i)).MyPlates.GetUpperBound(0)
                     Else
                         ' Plates of one size show a single row for plate 0, whatever Nhelix is.
                         PlateNo = 0
-                        Call REP1.addLine(0, "Helical anchor: " & HelicalAnchors(usedAnchors(i)).Name & ", uses " & HelicalAnchors(usedAnchors(i)).Nhelix & "  same sized plate.", SECTION_TEXT_FONT)
+                        Call REP1.addLine(0, "Helical anchor: " & ModMain.HelicalAnchors(usedAnchors(i)).Name & ", uses " & ModMain.HelicalAnchors(usedAnchors(i)).Nhelix & "  same sized plate.", SECTION_TEXT_FONT)
                     End If
                     ' ReDim drops the previous anchor's table, so each anchor starts from empty
                     ' cells with rows 0..PlateNo+2.
@@ -99,22 +99,22 @@ Partial Module Reports
                         ' Plate numbers are printed 1-based. The integer becomes text through
                         ' Option Strict Off.
                         TABLE(0, j + 2) = j + 1
-                        TABLE(2, j + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).MyPlates(j).S, 2).ToString
-                        TABLE(3, j + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).MyPlates(j).AhelixEffective, 3).ToString
-                        TABLE(4, j + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).MyPlates(j).Qs, 1).ToString
+                        TABLE(2, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).S, 2).ToString
+                        TABLE(3, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).AhelixEffective, 3).ToString
+                        TABLE(4, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).Qs, 1).ToString
                         ' B and Bext default to "-", and each shape below overwrites only the
                         ' columns it uses. A shape not listed leaves Dhel blank.
                         TABLE(5, j + 2) = "-" : TABLE(6, j + 2) = "-"
-                        Select Case HelicalAnchors(usedAnchors(i)).PlateShape
+                        Select Case ModMain.HelicalAnchors(usedAnchors(i)).PlateShape
                             Case PlateShapeConst.Circular, PlateShapeConst.Square
-                                TABLE(1, j + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).MyPlates(j).Dh, 2).ToString
+                                TABLE(1, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).Dh, 2).ToString
                             Case PlateShapeConst.DoubleRectangular
-                                TABLE(1, j + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).MyPlates(j).Dh, 2).ToString
-                                TABLE(5, j + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
+                                TABLE(1, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).Dh, 2).ToString
+                                TABLE(5, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
                             Case PlateShapeConst.Rectangular
                                 TABLE(1, j + 2) = "-"
-                                TABLE(5, j + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
-                                TABLE(6, j + 2) = Math.Round(HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
+                                TABLE(5, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
+                                TABLE(6, j + 2) = Math.Round(ModMain.HelicalAnchors(usedAnchors(i)).MyPlates(j).B, 2).ToString
                         End Select
                     Next
                     Call REP1.addTable(0, Widths, TABLE, DevExpress.XtraPrinting.BorderSide.All Or DevExpress.XtraPrinting.BorderSide.Left Or DevExpress.XtraPrinting.BorderSide.Right, TABLE_FONT, 2, True)
@@ -124,7 +124,7 @@ Partial Module Reports
                     Call REP1.addLines(0, "Torque rating method parameters for helical anchor.", SECTION_TEXT_FONT)
                     ' The torque rating is rounded to 3 decimals and labelled with the moment
                     ' unit.
-                    Call REP1.addLines(0, "Torque rating (by Manufacturer) = " & Math.Round(HelicalAnchors(n).TorqueRating, 3) & " " & MOD_3D_Project.GeneralInfo().UnitM, SECTION_TEXT_FONT)
+                    Call REP1.addLines(0, "Torque rating (by Manufacturer) = " & Math.Round(ModMain.HelicalAnchors(n).TorqueRating, 3) & " " & MOD_3D_Project.GeneralInfo().UnitM, SECTION_TEXT_FONT)
                 Next
                 Call REP1.addLines(0, ReportContent.getBlock("Helical", "legend"), SECTION_TEXT_FONT)
                 Helicals = REP1.getReport
@@ -135,7 +135,7 @@ Partial Module Reports
         Public Shared Function PileSectionData(ByRef SP As Helical_Pile, ByRef IsExtended As Boolean) As XtraReport
             ' Helical piles return the helical anchor report for SP.Index, and the concrete
             ' segment loop below is skipped.
-            If SP.IsHelical Then : Return Helicals(HelicalAnchors(SP.Index))
+            If SP.IsHelical Then : Return Helicals(ModMain.HelicalAnchors(SP.Index))
             Else
                 Dim REP1 As New XtraReportBuilder
                 Dim i As Integer
@@ -143,7 +143,7 @@ Partial Module Reports
                     ' Each segment refers to a section through NonHelicalIndex, so several
                     ' segments can print the same section.
                     Dim csec As New ConcreteSection(1), j As Integer = SP.Li(i).NonHelicalIndex
-                    csec = NonHelicalSections(j).getConcreteSection
+                    csec = ModMain.NonHelicalSections(j).getConcreteSection
                     Dim printLine As New List(Of String), repI As New XtraReport
                     printLine.Add("Section: " & i + 1 & ", Segment Length DL= " & Math.Round(SP.Li(i).dL, 3) & MOD_3D_Project.GeneralInfo().UnitL)
                     ' The Li to Lf range is printed only when the pile has more than one segment.
@@ -152,12 +152,12 @@ Partial Module Reports
                     Call REP1.addSubreport(0, repI)
                     ' Drilled and driven concrete piles get no interaction diagram. Every other
                     ' non-helical section type adds one after its section table.
-                    If Not (NonHelicalSections(j).SectionType = ModMain.NonHelicalAnchorSectionType.ConcreteDrilledPile Or NonHelicalSections(j).SectionType = ModMain.NonHelicalAnchorSectionType.ConcreteDrivenPile) Then
+                    If Not (ModMain.NonHelicalSections(j).SectionType = ModMain.NonHelicalAnchorSectionType.ConcreteDrilledPile Or ModMain.NonHelicalSections(j).SectionType = ModMain.NonHelicalAnchorSectionType.ConcreteDrivenPile) Then
                         Dim CDET As SectionAnalysis.SectionState
                         ' An exception while building the envelope is swallowed, so that segment
                         ' simply has no diagram and the loop goes on.
                         Try
-                            CDET = New SectionAnalysis.SectionState : CDET = NonHelicalSections(j).getDetailedSection
+                            CDET = New SectionAnalysis.SectionState : CDET = ModMain.NonHelicalSections(j).getDetailedSection
                             SubReport.AddDetaileSectionEnvelopeToReport(REP1, CDET)
                         Catch ex As Exception
                         End Try
@@ -165,7 +165,7 @@ Partial Module Reports
                 Next
                 ' Fin tables appear only for cylindrical piles with at least one fin.
                 If SP.GeneralType = PileGeneralType.Cylindrical AndAlso SP.MyFins.Count > 0 Then
-                    Dim tableFin(,) As String = PileFinArrangement.GenerateTable(SP.MyFins, MOD_3D_Project.Project3D.GeneralInfo)
+                    Dim tableFin(,) As String = MOD_PileFins.PileFinArrangement.GenerateTable(SP.MyFins, MOD_3D_Project.Project3D.GeneralInfo)
                     If (tableFin Is Nothing) = False Then
                         ' There is one width per table column, taken from the first dimension of
                         ' tableFin, and each is 80.
@@ -174,9 +174,9 @@ Partial Module Reports
                         Call REP1.addTable(0, widths, tableFin, DevExpress.XtraPrinting.BorderSide.All Or DevExpress.XtraPrinting.BorderSide.Left Or DevExpress.XtraPrinting.BorderSide.Right, MyFontMedium, 1, True)
                         ' Each configuration returned for the fins gets its own subreport after
                         ' the arrangement table.
-                        Dim Flist As List(Of PileFinConfiguration) = PileFinArrangement.GenerateListOfUsedConfigs(SP.MyFins)
+                        Dim Flist As List(Of MOD_PileFins.PileFinConfiguration) = MOD_PileFins.PileFinArrangement.GenerateListOfUsedConfigs(SP.MyFins)
                         If (Flist Is Nothing) = False AndAlso Flist.Count > 0 Then
-                            For Each configFin As PileFinConfiguration In Flist
+                            For Each configFin As MOD_PileFins.PileFinConfiguration In Flist
                                 Call REP1.addSubreport(0, GenerateFinConfgig(configFin, MOD_3D_Project.Project3D.GeneralInfo))
                             Next
                         End If

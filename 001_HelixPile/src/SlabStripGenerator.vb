@@ -2,7 +2,7 @@ Module MOD_SlabStripGenerator
     Public Class SlabStripGenerator
 
         Public Shared Function GenerateSlabStripsRect(ByRef f As MOD_Footings.Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)
-            Dim FT As Footing
+            Dim FT As MOD_Footings.Footing
             FT = f
             Dim myStrips As New List(Of SlabStrip)
             Dim W As Double
@@ -111,7 +111,7 @@ Module MOD_SlabStripGenerator
                 MyTolProj = 0.25
                 ' Edge gaps narrower than 0.25 (0.1 for unit systems after eUS) are left without a
                 ' strip.
-                If GeneralInfo().UnitSystem > eUnitSystem.eUS Then MyTolProj = 0.1
+                If MOD_3D_Project.GeneralInfo().UnitSystem > eUnitSystem.eUS Then MyTolProj = 0.1
                 If myStrips.Count > 1 Then
                     ' The For limit is read once, so fill strips appended inside the loop are not
                     ' compared as neighbours. Only consecutive column strips are tested.
@@ -351,7 +351,7 @@ Module MOD_SlabStripGenerator
         End Function
         Public Shared Function GenerateSlabAnyShape(ByRef F As MOD_Footings.Footing, Optional PrefWidth As Double = -1) As List(Of SlabStrip)
             Dim myStrips As New List(Of SlabStrip)
-            Dim FT As Footing = F
+            Dim FT As MOD_Footings.Footing = F
             Dim MyBaseWidth As Double
             MyBaseWidth = FT.T
             Dim Xmin As Double
@@ -461,7 +461,7 @@ Module MOD_SlabStripGenerator
                 dMin_X_Between_Strips = MyBaseWidth / 4
                 Dim MyTolProj As Double
                 MyTolProj = 0.25
-                If GeneralInfo().UnitSystem > eUnitSystem.eUS Then MyTolProj = 0.1
+                If MOD_3D_Project.GeneralInfo().UnitSystem > eUnitSystem.eUS Then MyTolProj = 0.1
                 If myStrips.Count > 1 Then
                     For IC = 0 To myStrips.Count - 2
                         x1 = myStrips(IC).N1.X + myStrips(IC).Width / 2
@@ -1233,9 +1233,9 @@ Module MOD_SlabStripGenerator
                     End If
                     ' The bar count uses the parent strip's width, so every segment of a strip
                     ' gets the same count.
-                    R_Top.N = s.Width * GeneralInfo().ConvLD / R_Top.Space
+                    R_Top.N = s.Width * MOD_3D_Project.GeneralInfo().ConvLD / R_Top.Space
                     R_Top.Ast = R_Top.N * R_Top.R.Ast
-                    R_Bot.N = s.Width * GeneralInfo().ConvLD / R_Bot.Space
+                    R_Bot.N = s.Width * MOD_3D_Project.GeneralInfo().ConvLD / R_Bot.Space
                     R_Bot.Ast = R_Bot.N * R_Bot.R.Ast
                     x.RTOP.Add(R_Top)
                     x.RBOT.Add(R_Bot)
@@ -1329,10 +1329,10 @@ Module MOD_SlabStripGenerator
 
             Dim CRS1 As New ShearDesign.ShearCalculator
 
-            CSB.Fc = Concrete(CSB.ConcMatIndex).Fc
-            CSB.Fy = RebarSteel(CSB.RebarMatIndex).Fb
+            CSB.Fc = ModMain.Concrete(CSB.ConcMatIndex).Fc
+            CSB.Fy = ModMain.RebarSteel(CSB.RebarMatIndex).Fb
             CSB.Pass_Fcd_Fyd(CC)
-            CSB.E = Concrete(CSB.ConcMatIndex).E
+            CSB.E = ModMain.Concrete(CSB.ConcMatIndex).E
             Dim CL As New SectionAnalysis.SectionState
             Dim MbotEnv As Double
             Dim MtopEnv As Double
@@ -1343,8 +1343,8 @@ Module MOD_SlabStripGenerator
             Dim EpsSh As Double
             Dim A_Pol As Double
             Dim phiMAT As Double = GFRP_DesignCode.Return_PHI_MAT(True, True)
-            CL.SetFromConcreteSection(CSB, 0.0, True, True, False, 0, True, 0, Concrete, ModMain.RebarSteel, MyI)
-            CL.GenerateEnvelope(ModMain.RebarSteel, Concrete, CSB, CC, phiMAT, MyI, False, False, 0.0)
+            CL.SetFromConcreteSection(CSB, 0.0, True, True, False, 0, True, 0, ModMain.Concrete, ModMain.RebarSteel, MyI)
+            CL.GenerateEnvelope(ModMain.RebarSteel, ModMain.Concrete, CSB, CC, phiMAT, MyI, False, False, 0.0)
 
             Call CL.DetermineAllowableMomentsFromEnvelope(MbotEnv, MtopEnv, 0.0, True)
             ' Capacities are stored as magnitudes. The checks divide the moment envelopes by these
@@ -1394,7 +1394,7 @@ Module MOD_SlabStripGenerator
 
                 ' The path is offset by the cover of the xx bottom set, with a negative sign. This
                 ' one offset path trims both top and bottom bars.
-                Dim dIns As Double = -FT.PreferredReinforcements.RBOTxx.C * GeneralInfo().ConvDX
+                Dim dIns As Double = -FT.PreferredReinforcements.RBOTxx.C * MOD_3D_Project.GeneralInfo().ConvDX
                 Dim xrebar() As Double
                 Dim yrebar() As Double
                 Offset_Path(xpath, ypath, xrebar, yrebar, dIns, False)
@@ -1732,7 +1732,7 @@ Module MOD_SlabStripGenerator
             If R3.N.Count > 1 Then
                 If Path_Segment_Intersect_List(xp, yp, R3.N(0).X, R3.N(0).Y, R3.N(1).X, R3.N(1).Y, xt, yt) Then
                     Dim depth As Double = R3.c
-                    Dim G = GeneralInfo()
+                    Dim G = MOD_3D_Project.GeneralInfo()
 
 
                     ' An end outside the path is moved to the nearest intersection with it. Ends
@@ -2021,8 +2021,8 @@ Module MOD_SlabStripGenerator
                 cRs1.PassConcreteCodeSettings(ConcreteCodes(DS.ConcCodeIndex), DS.ConcCodeIndex)
                 Dim HasCapDisplacementFailure As Boolean = False
 
-                HasDesignErrors = cRs1.OptimizeConcreteSectionWithMinMaxSpacing(CSB, HasCapDisplacementFailure, MyC, ConcreteCodeIndex, IsDActuation, DS.ProjectInfo, 0.0, False, Wf, vP_u, PHI_c, PHI_s, RebarSteel, _
-                                                        Concrete, MyResult, DS.SizeStandard, False, False, 1, AddBaseDescribe, TreatAsSlab, MinSpacing, MaxSpacing)
+                HasDesignErrors = cRs1.OptimizeConcreteSectionWithMinMaxSpacing(CSB, HasCapDisplacementFailure, MyC, ConcreteCodeIndex, IsDActuation, DS.ProjectInfo, 0.0, False, Wf, vP_u, PHI_c, PHI_s, ModMain.RebarSteel, _
+                                                        ModMain.Concrete, MyResult, DS.SizeStandard, False, False, 1, AddBaseDescribe, TreatAsSlab, MinSpacing, MaxSpacing)
                 ' True means the optimised section is copied to every segment of this strip.
                 If HasDesignErrors = True Then
                     For Each myss In MyS.Strips
@@ -2228,8 +2228,8 @@ Module MOD_SlabStripGenerator
             If p.MyPile.IsHelical Then
                 If p.UseHeaderPlate = False Then
                     With p.MyPile
-                        Outerpoly = HelicalAnchors(.MyPile.Index).ReturnCoordinatePath(.X, .Y, MyI.ConvDX, Ang)
-                        If HelicalAnchors(.MyPile.Index).SectionType = eHel_Pile_Section_type.Pipe Or HelicalAnchors(.MyPile.Index).HasExternalPipe Or HelicalAnchors(.MyPile.Index).HasExternalRC Then
+                        Outerpoly = ModMain.HelicalAnchors(.MyPile.Index).ReturnCoordinatePath(.X, .Y, MyI.ConvDX, Ang)
+                        If ModMain.HelicalAnchors(.MyPile.Index).SectionType = eHel_Pile_Section_type.Pipe Or ModMain.HelicalAnchors(.MyPile.Index).HasExternalPipe Or ModMain.HelicalAnchors(.MyPile.Index).HasExternalRC Then
                         End If
 
 
@@ -2252,9 +2252,9 @@ Module MOD_SlabStripGenerator
                 Dim CSB As New ConcreteSection(S)
 
                 i = p.MyPile.MyPile.Li(0).NonHelicalIndex
-                CopySections(NonHelicalSections(i).getConcreteSection, CSB)
+                CopySections(ModMain.NonHelicalSections(i).getConcreteSection, CSB)
                 Dim Rdetail As New SectionAnalysis.SectionState
-                Rdetail.SetFromConcreteSection(CSB, 0.0, True, False, True, 0, CSB.IsBeam, 1, Concrete, ModMain.RebarSteel, Project3D.GeneralInfo)
+                Rdetail.SetFromConcreteSection(CSB, 0.0, True, False, True, 0, CSB.IsBeam, 1, ModMain.Concrete, ModMain.RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
                 Select Case CSB.Type
                     Case eConcreteSectionType.Circular_Composite_RC
                         Select Case CSB.SteelBMS(0).BM.Type
@@ -2930,12 +2930,12 @@ Module MOD_SlabStripGenerator
             If F.MaterialType = eMaterialType.Rock Then Exit Sub
             'Calculate punching zones
             Dim a As New ShearDesign.ShearCalculator
-            Dim fc As Double = Concrete(F.ConcMatIndex).Fc
+            Dim fc As Double = ModMain.Concrete(F.ConcMatIndex).Fc
             Dim res As New FormulaFormatting.FractionBuilder
             ' For ACI codes one stress is used for all perimeters, converted by ConvEA·ConvLD².
             ' For other codes it is recomputed for each perimeter below.
             Dim varstress As Double = a.ACI_318_2019_PunchingShearStressVc(fc, res, DS.ProjectInfo)
-            Dim fy As Double = RebarSteel(F.RebarMatIndex).Fb
+            Dim fy As Double = ModMain.RebarSteel(F.RebarMatIndex).Fb
             varstress = varstress * DS.ProjectInfo.ConvEA * DS.ProjectInfo.ConvLD ^ 2
             Dim NC As Integer
             NC = DS.GetNumberOfStages

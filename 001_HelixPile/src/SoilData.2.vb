@@ -229,22 +229,22 @@ Partial Public Class SoilData
 
 
 
-                UpdateSoilUnits(DesignSections(_currentRow).SectionDes.UnitSystem)
+                UpdateSoilUnits(CountryLookup.DesignSections(_currentRow).SectionDes.UnitSystem)
             Catch ex As Exception
 
             End Try
 
             UpdateClassificationOptions()
-            _layerCount2 = Project3D.Materials.Count - 1
-            Global.EarthPressure.LayerCount = Project3D.Materials.Count - 1
+            _layerCount2 = CountryLookup.Project3D.Materials.Count - 1
+            Global.EarthPressure.LayerCount = CountryLookup.Project3D.Materials.Count - 1
 
             For i = 1 To _layerCount2
 
-                If Project3D.Materials(i) Is Nothing Then
-                    Project3D.Materials(i) = New MODsoils.Soil(True)
+                If CountryLookup.Project3D.Materials(i) Is Nothing Then
+                    CountryLookup.Project3D.Materials(i) = New MODsoils.Soil(True)
                 End If
                 _indexList.Add(i)
-                _layers.Add(Project3D.Materials(i).Clone(True, True)) 'make a copy en-masse'
+                _layers.Add(CountryLookup.Project3D.Materials(i).Clone(True, True)) 'make a copy en-masse'
             Next
 
 

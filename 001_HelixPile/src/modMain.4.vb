@@ -182,7 +182,7 @@ Partial Module ModMain
         ' Project3D, and MyB is not used.
         If UseCustomLines Then
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, Project3D)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, MySoils, CountryLookup.Project3D)
             Return SVE_BASE(MyN, X, Y, ELW, u, MyST, My_BX, AddWaterAboveY, MyU, MySoils, DS, IncludeFieldSurchargesB)
         Else
             Return SVE_BASE(MyN, X, Y, ELW, u, MyST, MyB, AddWaterAboveY, MyU, MySoils, DS, IncludeFieldSurchargesB)
@@ -488,7 +488,7 @@ Partial Module ModMain
                     ' The Su profile adjustment applies only when Z lies in a boring layer, index
                     ' above 0, and the soil is undrained for the stage's mode.
                     If tempLindex > 0 And MySoil.IsUndrainedState(DS.Stages(MyN).UndrainedAnalysis) Then
-                        AdjustForSoilSuProfiles(MySoil, MyB.MyLayers(tempLindex).LayerIndx, MyN, MyB, DS, Z, Project3D.SuProfiles)
+                        AdjustForSoilSuProfiles(MySoil, MyB.MyLayers(tempLindex).LayerIndx, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
                     End If
                 End If
             End If
@@ -532,7 +532,7 @@ Partial Module ModMain
                 If DS.SuProfileTags.Count > 0 Then
                     Dim tempLindex As Integer = LayerIndexAtEL(MyB, Z)
                     If tempLindex > 0 And MySoil.IsUndrainedState(DS.Stages(MyN).UndrainedAnalysis) Then
-                        AdjustForSoilSuProfiles(MySoil, MyB.MyLayers(tempLindex).LayerIndx, MyN, MyB, DS, Z, Project3D.SuProfiles)
+                        AdjustForSoilSuProfiles(MySoil, MyB.MyLayers(tempLindex).LayerIndx, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
                     End If
                 End If
             End If
@@ -556,7 +556,7 @@ Partial Module ModMain
                               ByRef ForceNailMassParametersB As Boolean) As MODsoils.Soil
 
         ' Uses stage MyN and the global Project3D.
-        Return SoilAt_XYZ(MyN, X, Z, DS.Stages(MyN), MyB, MySoils, tempUserCode, UseRadians, DS, UseCustomLineMode, UseSlopeCodeB, ForceNailMassParametersB, Project3D)
+        Return SoilAt_XYZ(MyN, X, Z, DS.Stages(MyN), MyB, MySoils, tempUserCode, UseRadians, DS, UseCustomLineMode, UseSlopeCodeB, ForceNailMassParametersB, MOD_3D_Project.Project3D)
 
     End Function
 
@@ -573,7 +573,7 @@ Partial Module ModMain
             tempID = soilIDAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
         Else
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, Project3D.Soils, Project3D)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Soils, CountryLookup.Project3D)
             tempID = soilIDAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
         End If
         Return tempID
@@ -604,7 +604,7 @@ Partial Module ModMain
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, MyB)
         Else
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, Project3D.Soils, Project3D)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Soils, CountryLookup.Project3D)
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
         End If
         Return tempLayerIndex
@@ -627,7 +627,7 @@ Partial Module ModMain
             If tempLayerIndex >= 0 Then tempOCR = MyB.OCR(tempLayerIndex)
         Else
             Dim My_BX As BoringHelpers.Boring = New BoringHelpers.Boring(False)
-            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, Project3D.Soils, Project3D)
+            DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, My_BX, CountryLookup.Project3D.Soils, CountryLookup.Project3D)
             tempLayerIndex = LayerAt_XYZ_BASE(MyN, X, Z, MyST, My_BX)
             If tempLayerIndex >= 0 Then tempOCR = My_BX.OCR(tempLayerIndex)
         End If
@@ -708,7 +708,7 @@ Partial Module ModMain
             ' as set.
             If DS.SuProfileTags.Count > 0 Then
                 If UndrainedSoil Then
-                    AdjustForSoilSuProfiles(tempSoil, MyB.MyLayers(ff).LayerIndx, MyN, MyB, DS, Z, Project3D.SuProfiles)
+                    AdjustForSoilSuProfiles(tempSoil, MyB.MyLayers(ff).LayerIndx, MyN, MyB, DS, Z, CountryLookup.Project3D.SuProfiles)
                 End If
             End If
 
