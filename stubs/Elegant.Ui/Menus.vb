@@ -1,6 +1,7 @@
 ' Stand-in for the commercial ribbon control set "Elegant.Ui" (not the real library): its popup menus.
 ' A PopupMenu is a Windows Forms ToolStripDropDown showing its Items (controls, mostly buttons) in a
-' column; a click on an item runs the item's own Click and closes the popup. ContextMenu,
+' column, laid out and sized each time it opens; a click on an item runs the item's own Click and closes
+' the popup. ContextMenu,
 ' ApplicationMenu and its right pane are popup menus too; ContextMenuExtenderProvider opens a
 ' control's popup on a right click. Placement offsets and popup styling are only held.
 
@@ -11,18 +12,17 @@ Namespace Elegant.Ui
         Implements System.ComponentModel.ISupportInitialize
 
         Private ReadOnly _items As New ListWithEvents(Of Control)
-        Private ReadOnly _panel As New FlowLayoutPanel()
+        Private ReadOnly _panel As New System.Windows.Forms.Panel()
+        Private ReadOnly _host As ToolStripControlHost
 
         Public Sub New()
-            _panel.FlowDirection = FlowDirection.TopDown
-            _panel.WrapContents = False
-            _panel.AutoSize = True
-            _panel.AutoSizeMode = AutoSizeMode.GrowAndShrink
             _panel.Margin = System.Windows.Forms.Padding.Empty
             _panel.Font = Control.DefaultFont
             _items.ItemAdded = AddressOf AddItem
             _items.ItemRemoved = AddressOf RemoveItem
-            MyBase.Items.Add(New ToolStripControlHost(_panel) With {.AutoSize = True, .Margin = System.Windows.Forms.Padding.Empty})
+            _host = New ToolStripControlHost(_panel) With {.AutoSize = False, .Margin = System.Windows.Forms.Padding.Empty,
+                                                         .Padding = System.Windows.Forms.Padding.Empty}
+            MyBase.Items.Add(_host)
         End Sub
 
         Public Sub New(ByVal container As System.ComponentModel.IContainer)
@@ -55,8 +55,32 @@ Namespace Elegant.Ui
             If Not TypeOf sender Is DropDown AndAlso Not TypeOf sender Is SplitButton Then Close()
         End Sub
 
+        ''' <summary>Stacks the items in one column as wide as the widest, and fits the panel (and so the
+        ''' popup) to them. The host is sized by hand and the panel set on it, as Mono's host keeps an
+        ''' auto-sized host at its first size and centres the panel on that size.</summary>
+        Private Sub Arrange()
+            Dim width = 0
+            For Each item In _items
+                width = Math.Max(width, item.Width)
+            Next
+            Dim y = 0
+            For Each item In _items
+                item.SetBounds(0, y, width, item.Height)
+                y += item.Height + 1
+            Next
+            _host.Size = New Size(Math.Max(width, 20), Math.Max(y - 1, 4))
+            PerformLayout()
+            _panel.Bounds = _host.Bounds
+        End Sub
+
+        Protected Overrides Sub OnOpening(ByVal e As System.ComponentModel.CancelEventArgs)
+            Arrange()
+            MyBase.OnOpening(e)
+        End Sub
+
         ''' <summary>Opens beside the control that owns it, on the side its PlacementMode names.</summary>
         Friend Sub ShowBeside(ByVal owner As Control)
+            Arrange()
             Dim size = GetPreferredSize(System.Drawing.Size.Empty)
             Dim at As Point
             Select Case PlacementMode
