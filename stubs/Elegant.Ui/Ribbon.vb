@@ -1,6 +1,7 @@
 ' Stand-in for the commercial ribbon control set "Elegant.Ui" (not the real library): the ribbon and
 ' tab controls as plain Windows Forms. Ribbon is a tab control docked at the top of its form;
-' each RibbonTabPage sets its RibbonGroups side by side; a RibbonGroup is a captioned box that, on
+' each RibbonTabPage sets its RibbonGroups side by side (scrolling sideways when they are wider than
+' the window); a RibbonGroup is a captioned box that, on
 ' a ribbon page, stacks its buttons in columns. TabPages are kept in a list that the tab control
 ' follows. RecentDocumentsControl is a list box raising ItemClick. No ribbon styling or key tips.
 
@@ -78,21 +79,51 @@ Namespace Elegant.Ui
         End Property
     End Class
 
-    ''' <summary>A ribbon page: its groups stand side by side, full height.</summary>
+    ''' <summary>A ribbon page: its groups stand side by side, full height; the page scrolls sideways
+    ''' when they are wider than the window.</summary>
     Public Class RibbonTabPage
         Inherits TabPage
 
+        Private _placing As Boolean
+
+        Public Sub New()
+            AutoScroll = True
+        End Sub
+
+        ''' <summary>Sets the groups side by side at full height, or, where they overflow, at the height that
+        ''' the scroll bar leaves (a group refits its width to its height), so nothing scrolls up and down.
+        ''' It keeps the height it had unless that no longer fits, so groups don't swap heights endlessly.</summary>
         Protected Overrides Sub OnLayout(ByVal e As LayoutEventArgs)
             MyBase.OnLayout(e)
+            If _placing Then Return ' a group resized by the placing below asks again
+            _placing = True
+            Try
+                Dim full = Height - 4, belowBar = full - SystemInformation.HorizontalScrollBarHeight
+                Dim overflowing = AutoScrollMinSize.Width > Width
+                Dim x = PlaceGroups(If(overflowing, belowBar, full))
+                If Not overflowing AndAlso x > Width Then
+                    x = PlaceGroups(belowBar)
+                ElseIf overflowing AndAlso x <= Width Then
+                    x = PlaceGroups(full) ' taller groups are no wider
+                End If
+                Dim extent = New Size(x, 0)
+                If AutoScrollMinSize <> extent Then AutoScrollMinSize = extent
+            Finally
+                _placing = False
+            End Try
+        End Sub
+
+        Private Function PlaceGroups(ByVal groupHeight As Integer) As Integer
             Dim area = DisplayRectangle
             Dim x = area.Left + 2
             For Each c As Control In Controls
                 If TypeOf c Is RibbonGroup Then
-                    c.SetBounds(x, area.Top + 2, c.Width, area.Height - 4)
+                    c.SetBounds(x, area.Top + 2, c.Width, groupHeight)
                     x += c.Width + 2
                 End If
             Next
-        End Sub
+            Return x - area.Left
+        End Function
     End Class
 
     ''' <summary>A captioned group of controls; on a ribbon page it stacks them in columns (a tall one stands alone)
