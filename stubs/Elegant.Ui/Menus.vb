@@ -1,9 +1,10 @@
 ' Stand-in for the commercial ribbon control set "Elegant.Ui" (not the real library): its popup menus.
 ' A PopupMenu is a Windows Forms ToolStripDropDown showing its Items (controls, mostly buttons) in a
 ' column, laid out and sized each time it opens; a click on an item runs the item's own Click and closes
-' the popup. ContextMenu,
-' ApplicationMenu and its right pane are popup menus too; ContextMenuExtenderProvider opens a
-' control's popup on a right click. Placement offsets and popup styling are only held.
+' the popup. ContextMenu is a popup menu too. ApplicationMenu (opened by the ribbon's application tab)
+' shows its items with its right pane's items (the recent files) in a second column.
+' ContextMenuExtenderProvider opens a control's popup on a right click. Placement offsets and popup
+' styling are only held.
 
 Namespace Elegant.Ui
 
@@ -50,25 +51,48 @@ Namespace Elegant.Ui
             _panel.Controls.Remove(item)
         End Sub
 
-        ''' <summary>An item that opens a popup of its own keeps this one open.</summary>
+        ''' <summary>Closes the popup that shows the clicked item (this one, or the application menu that shows
+        ''' this right pane); an item that opens a popup of its own keeps it open.</summary>
         Private Sub CloseAfterClick(ByVal sender As Object, ByVal e As EventArgs)
-            If Not TypeOf sender Is DropDown AndAlso Not TypeOf sender Is SplitButton Then Close()
+            If TypeOf sender Is DropDown OrElse TypeOf sender Is SplitButton Then Return
+            Dim shown = CType(sender, Control).Parent
+            While shown IsNot Nothing AndAlso Not TypeOf shown Is ToolStripDropDown
+                shown = shown.Parent
+            End While
+            If shown IsNot Nothing Then CType(shown, ToolStripDropDown).Close()
         End Sub
 
-        ''' <summary>Stacks the items in one column as wide as the widest, and fits the panel (and so the
-        ''' popup) to them. The host is sized by hand and the panel set on it, as Mono's host keeps an
-        ''' auto-sized host at its first size and centres the panel on that size.</summary>
-        Private Sub Arrange()
+        Friend ReadOnly Property ItemPanel As System.Windows.Forms.Panel
+            Get
+                Return _panel
+            End Get
+        End Property
+
+        ''' <summary>Stacks the items in one column as wide as the widest (an item is at least its preferred
+        ''' size) and returns the size they take.</summary>
+        Friend Function StackItems() As Size
             Dim width = 0
             For Each item In _items
-                width = Math.Max(width, item.Width)
+                width = Math.Max(width, Math.Max(item.Width, item.GetPreferredSize(Size.Empty).Width))
             Next
             Dim y = 0
             For Each item In _items
-                item.SetBounds(0, y, width, item.Height)
-                y += item.Height + 1
+                Dim h = Math.Max(item.Height, item.GetPreferredSize(Size.Empty).Height)
+                item.SetBounds(0, y, width, h)
+                y += h + 1
             Next
-            _host.Size = New Size(Math.Max(width, 20), Math.Max(y - 1, 4))
+            Return New Size(width, Math.Max(y - 1, 0))
+        End Function
+
+        Friend Overridable Sub Arrange()
+            FitTo(StackItems())
+        End Sub
+
+        ''' <summary>Fits the panel (and so the popup) to its content. The host is sized by hand and the
+        ''' panel set on it, as Mono's host keeps an auto-sized host at its first size and centres the
+        ''' panel on that size.</summary>
+        Friend Sub FitTo(ByVal content As Size)
+            _host.Size = New Size(Math.Max(content.Width, 20), Math.Max(content.Height, 4))
             PerformLayout()
             _panel.Bounds = _host.Bounds
         End Sub
@@ -110,9 +134,30 @@ Namespace Elegant.Ui
         End Sub
     End Class
 
-    ''' <summary>The ribbon's application (file) menu.</summary>
+    ''' <summary>The ribbon's application (file) menu: its items, and its right pane's items in a column
+    ''' beside them.</summary>
     Public Class ApplicationMenu
         Inherits PopupMenu
+
+        Public Property RightPanePopupMenu As ApplicationMenuRightPanePopupMenu
+
+        ''' <summary>Shows the right pane's own panel (so the pane's items, as the program refills them, stand
+        ''' here) to the right of this menu's items.</summary>
+        Friend Overrides Sub Arrange()
+            Dim content = StackItems()
+            If RightPanePopupMenu IsNot Nothing Then
+                Dim pane = RightPanePopupMenu.ItemPanel
+                Dim paneSize = RightPanePopupMenu.StackItems()
+                Dim x = If(content.Width > 0, content.Width + 4, 0)
+                If pane.Parent IsNot ItemPanel Then ItemPanel.Controls.Add(pane)
+                ' its own popup's host hides it while that popup is closed, and places it when it is resized
+                pane.Size = paneSize
+                pane.Location = New Point(x, 0)
+                pane.Visible = True
+                content = New Size(x + paneSize.Width, Math.Max(content.Height, paneSize.Height))
+            End If
+            FitTo(content)
+        End Sub
     End Class
 
     ''' <summary>The right pane of the application menu (the recent files).</summary>

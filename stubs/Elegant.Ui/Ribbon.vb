@@ -1,5 +1,6 @@
 ' Stand-in for the commercial ribbon control set "Elegant.Ui" (not the real library): the ribbon and
-' tab controls as plain Windows Forms. Ribbon is a tab control docked at the top of its form;
+' tab controls as plain Windows Forms. Ribbon is a tab control docked at the top of its form, with a
+' first tab that opens its application menu;
 ' each RibbonTabPage sets its RibbonGroups side by side (scrolling sideways when they are wider than
 ' the window); a RibbonGroup is a captioned box that, on
 ' a ribbon page, stacks its buttons in columns. TabPages are kept in a list that the tab control
@@ -67,7 +68,44 @@ Namespace Elegant.Ui
             Height = 150
         End Sub
 
+        Private _applicationMenu As ApplicationMenu
+        Private _menuTab As System.Windows.Forms.TabPage
+
         Public Property Id As String
+
+        ''' <summary>The application menu, opened by a tab of its own at the ribbon's left. That tab is never
+        ''' selected, and is not one of the ribbon's TabPages.</summary>
+        Public Property ApplicationMenu As ApplicationMenu
+            Get
+                Return _applicationMenu
+            End Get
+            Set(ByVal value As ApplicationMenu)
+                _applicationMenu = value
+                If value Is Nothing OrElse _menuTab IsNot Nothing Then Return
+                _menuTab = New System.Windows.Forms.TabPage(If(String.IsNullOrEmpty(value.Text), "File", value.Text))
+                AllPages.Insert(0, _menuTab)
+                If SelectedTab Is _menuTab AndAlso AllPages.Count > 1 Then SelectedIndex = 1
+            End Set
+        End Property
+
+        ''' <summary>The tab control's own pages, the application menu's tab among them.</summary>
+        Private ReadOnly Property AllPages As System.Windows.Forms.TabControl.TabPageCollection
+            Get
+                Return CType(Me, System.Windows.Forms.TabControl).TabPages
+            End Get
+        End Property
+
+        Protected Overrides Sub OnSelecting(ByVal e As TabControlCancelEventArgs)
+            If e.TabPage IsNot Nothing AndAlso e.TabPage Is _menuTab Then
+                e.Cancel = True
+                If _applicationMenu IsNot Nothing Then
+                    Dim tab = GetTabRect(AllPages.IndexOf(_menuTab))
+                    _applicationMenu.Show(Me, New Point(tab.Left, tab.Bottom))
+                End If
+                Return
+            End If
+            MyBase.OnSelecting(e)
+        End Sub
 
         Public Property CurrentTabPage As RibbonTabPage
             Get
