@@ -1,6 +1,6 @@
 ' Stand-in for the commercial ribbon control set "Elegant.Ui" (not the real library): its buttons,
 ' built on System.Windows.Forms.Button so they draw and raise Click as Windows Forms does.
-' Button (images, screen tip), ToggleButton (Pressed, PressedChanged, radio groups by name),
+' Button (images, the images it shows, screen tip), ToggleButton (Pressed, PressedChanged, radio groups by name),
 ' DropDown (opens its Popup) and SplitButton (ButtonClick on the face, Popup on the arrow).
 ' No ribbon styling, key tips or informativeness levels: those values are only held.
 
@@ -80,6 +80,21 @@ Namespace Elegant.Ui
             Set(ByVal value As Image)
                 _smallImages.SetImage(RibbonGroupState.Normal, value)
             End Set
+        End Property
+
+        ''' <summary>The large image the button shows now: the program gives only the normal state's image, so
+        ''' this is DefaultLargeImage (a handler copies it to the split button that offers the choice).</summary>
+        Public ReadOnly Property LargeImage As Image
+            Get
+                Return _largeImages.GetImage(RibbonGroupState.Normal)
+            End Get
+        End Property
+
+        ''' <summary>The small image the button shows now (as LargeImage).</summary>
+        Public ReadOnly Property SmallImage As Image
+            Get
+                Return _smallImages.GetImage(RibbonGroupState.Normal)
+            End Get
         End Property
 
         ''' <summary>Large image above the text where the button is tall enough, else the small one beside it

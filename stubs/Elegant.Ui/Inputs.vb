@@ -52,6 +52,13 @@ Namespace Elegant.Ui
                 Return _screenTip
             End Get
         End Property
+
+        ''' <summary>The text as a number (the program reads it after checking that the text is numeric).</summary>
+        Public ReadOnly Property Value As Double
+            Get
+                Return CDbl(Text)
+            End Get
+        End Property
     End Class
 
     Public Class ComboBox

@@ -52,9 +52,11 @@ Namespace Elegant.Ui
         End Sub
 
         ''' <summary>Closes the popup that shows the clicked item (this one, or the application menu that shows
-        ''' this right pane); an item that opens a popup of its own keeps it open.</summary>
+        ''' this right pane); an item that opens a popup of its own, or an input clicked to type or pick in,
+        ''' keeps it open.</summary>
         Private Sub CloseAfterClick(ByVal sender As Object, ByVal e As EventArgs)
             If TypeOf sender Is DropDown OrElse TypeOf sender Is SplitButton Then Return
+            If TypeOf sender Is System.Windows.Forms.ComboBox OrElse TypeOf sender Is TextBoxBase OrElse TypeOf sender Is UpDownBase Then Return
             Dim shown = CType(sender, Control).Parent
             While shown IsNot Nothing AndAlso Not TypeOf shown Is ToolStripDropDown
                 shown = shown.Parent
