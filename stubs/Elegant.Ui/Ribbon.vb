@@ -1,8 +1,7 @@
 ' Stand-in for the commercial ribbon control set "Elegant.Ui" (not the real library): the ribbon and
 ' tab controls as plain Windows Forms. Ribbon is a tab control docked at the top of its form, with a
-' first tab that opens its application menu;
-' each RibbonTabPage sets its RibbonGroups side by side (scrolling sideways when they are wider than
-' the window); a RibbonGroup is a captioned box that, on
+' first tab that opens its application menu; each RibbonTabPage sets its RibbonGroups side by side,
+' scrolling sideways when they are wider than the window; a RibbonGroup is a captioned box that, on
 ' a ribbon page, stacks its buttons in columns. TabPages are kept in a list that the tab control
 ' follows. RecentDocumentsControl is a list box raising ItemClick. No ribbon styling or key tips.
 
