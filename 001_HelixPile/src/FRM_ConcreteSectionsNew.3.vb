@@ -1,11 +1,6 @@
 Partial Public Class FRM_ConcreteSectionsNew
     Inherits Form
 
-    Public GetVals As Boolean = False
-    Private _rowCount As Integer = 0
-    Private _columnCount As Integer = 1
-    Private _settingOneB As Integer = 0
-    Private _endIndex As Integer = 0
 
     Private Sub InitFormLocale()
         FormLocalizer.InitFormLocale(Me)

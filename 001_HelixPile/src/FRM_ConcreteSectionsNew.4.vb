@@ -294,16 +294,16 @@ Partial Public Class FRM_ConcreteSectionsNew
 
     End Sub
 
-    Private Sub BTNOk_Click(a As Object, b As EventArgs) Handles BTNOk.Click
+    Private Sub BTNOk_Click(a As Object, b As EventArgs) Handles OkButton.Click
         GetVals = True
         Me.Hide()
     End Sub
 
     Private Sub BTNCancel_Click(a As Object, b As EventArgs) _
-    Handles BTNCancel.Click
+    Handles CancelButton.Click
         Me.Hide()
     End Sub
-    Private Sub BTNNew_Click(a As Object, b As EventArgs) Handles BTNNew.Click
+    Private Sub BTNNew_Click(a As Object, b As EventArgs) Handles NewButton.Click
         Dim c As Integer = _sections.GetUpperBound(0)
         ReDim Preserve _sections(c + 1)
         _sections(c + 1) = _sections(c)
@@ -316,7 +316,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         ResetDetailedSection(SectionList.SelectedIndex)
     End Sub
     Private Sub BTNdelete_Click(a As Object, b As EventArgs) _
-    Handles BTNdelete.Click
+    Handles DeleteButton.Click
         Dim c As Integer = _sections.GetUpperBound(0)
         Dim k As Integer
         Dim i = SectionList.SelectedIndex

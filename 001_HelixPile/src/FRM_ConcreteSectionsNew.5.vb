@@ -302,7 +302,7 @@ Salto:
         End Try
     End Sub
 
-    Private Sub TXT_Nrtop_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_NRTOP.Validated
+    Private Sub TXT_Nrtop_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles RightTopTextBox.Validated
         InputErrorProvider.SetError(sender, "")
         Dim rebt As String = sender.Text
         Dim tmpIndex As Integer = SectionList.SelectedIndex
@@ -329,7 +329,7 @@ Salto:
         ResetDetailedSection(tmpIndex)
         Me.Invalidate()
     End Sub
-    Private Sub TXT_nRtop_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles NrbotBox.Validating, TXT_NRTOP.Validating
+    Private Sub TXT_nRtop_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles NrbotBox.Validating, RightTopTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
             Dim i As Integer = sender.Text

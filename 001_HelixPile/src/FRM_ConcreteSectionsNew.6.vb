@@ -17,7 +17,7 @@ Partial Public Class FRM_ConcreteSectionsNew
     End Sub
 
 
-    Private Sub BTN_EST_Beff_Click(sender As System.Object, e As System.EventArgs) Handles BTN_EST_Beff.Click
+    Private Sub BTN_EST_Beff_Click(sender As System.Object, e As System.EventArgs) Handles BeffButton.Click
         Dim i = SectionList.SelectedIndex
         Dim bf As Double
         If BfTextBox.Text = "" Or BfTextBox.Text = "" Then
@@ -33,7 +33,7 @@ Partial Public Class FRM_ConcreteSectionsNew
 
     End Sub
 
-    Private Sub BTN_EST_Clearance_Click(sender As System.Object, e As System.EventArgs) Handles BTN_EST_Clearance.Click
+    Private Sub BTN_EST_Clearance_Click(sender As System.Object, e As System.EventArgs) Handles ClearanceButton.Click
         Dim i = SectionList.SelectedIndex
         Dim j = RightTopComboBox.SelectedIndex
         Dim k = ValidatedComboBox.SelectedIndex
@@ -179,7 +179,7 @@ Partial Public Class FRM_ConcreteSectionsNew
 
     End Sub
 
-    Private Sub BTN_ImportDuctilePipe1_Click(sender As System.Object, e As System.EventArgs) Handles BTN_ImportDuctilePipe1.Click
+    Private Sub BTN_ImportDuctilePipe1_Click(sender As System.Object, e As System.EventArgs) Handles ImportDuctilePipeButton.Click
         Dim Bi = Me._sections(SectionList.SelectedIndex).SteelBeams(0).SteelSection
         Dim GUI As New FRM_DuctileIronPiles(Bi)
         Bi.Rotation = RotationTextBox.Text
@@ -362,12 +362,12 @@ Partial Public Class FRM_ConcreteSectionsNew
 
     End Sub
 
-    Private Sub Panel3_Paint(sender As System.Object, e As System.Windows.Forms.PaintEventArgs) Handles Panel3.Paint
+    Private Sub Panel3_Paint(sender As System.Object, e As System.Windows.Forms.PaintEventArgs) Handles ButtonPanel.Paint
 
     End Sub
 
 
-    Private Sub BTN_GEN_ENV_Click(sender As System.Object, e As System.EventArgs) Handles BTN_GEN_ENV.Click
+    Private Sub BTN_GEN_ENV_Click(sender As System.Object, e As System.EventArgs) Handles GenerateEnvButton.Click
         Try
 
             CorrelationPicker.clearCurves()
@@ -478,7 +478,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         Invalidate()
     End Sub
 
-    Private Sub BTN_PrestressReset_Click(sender As System.Object, e As System.EventArgs) Handles BTN_PrestressReset.Click
+    Private Sub BTN_PrestressReset_Click(sender As System.Object, e As System.EventArgs) Handles PrestressResetButton.Click
         Dim i = SectionList.SelectedIndex
         If i >= 0 Then
 

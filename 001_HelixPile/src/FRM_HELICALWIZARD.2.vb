@@ -323,7 +323,7 @@ Partial Public Class FRM_HelicalWizard
         End If
     End Sub
 
-    Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles BackButton.Click
+    Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
         Dim nxt As Integer = WizardTabs.SelectedIndex
         nxt -= 1
 

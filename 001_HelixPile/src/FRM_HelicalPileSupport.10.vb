@@ -56,13 +56,13 @@ Partial Public Class FRM_HelicalPileSupport
         End If
     End Sub
 
-    Private Sub BTN_EditBell_Click(sender As Object, e As EventArgs) Handles BTN_EditBell.Click
+    Private Sub BTN_EditBell_Click(sender As Object, e As EventArgs) Handles EditBellButton.Click
         Dim tmpBelledCaisson As New FRM_BelledCaisson(HelixEnd)
         tmpBelledCaisson.ShowDialog()
         tmpBelledCaisson.Dispose()
         GraphicsUpdate()
     End Sub
-    Private Sub Slider2_Scroll(sender As Object, e As EventArgs) Handles Slider2.Scroll
+    Private Sub Slider2_Scroll(sender As Object, e As EventArgs) Handles ScaleSlider.Scroll
 
     End Sub
     Private Sub CHK_IncludePostTensioning_CheckedChanged(sender As Object, e As EventArgs) Handles IncludePostTensioningCheckBox.CheckedChanged
@@ -174,7 +174,7 @@ Partial Public Class FRM_HelicalPileSupport
         End If
 
     End Sub
-    Private Sub BTN_FINS_Click(sender As Object, e As EventArgs) Handles BTN_FINS.Click
+    Private Sub BTN_FINS_Click(sender As Object, e As EventArgs) Handles FinishButton.Click
 
         Dim NewFrm As New FRM_FIN_ARRANGEMENTS(HelixStart.MyFins)
         If NewFrm.GetVals Then Refresh()

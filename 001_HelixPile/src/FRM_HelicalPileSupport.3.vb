@@ -1,8 +1,6 @@
 Partial Public Class FRM_HelicalPileSupport
     Inherits System.Windows.Forms.Form
 
-    Dim GetValues As Boolean = False
-    Dim SelectedIndex As Integer = 0
 
     Public Sub New(
                         ByRef MyCurrentSP As Integer,
@@ -291,7 +289,6 @@ Partial Public Class FRM_HelicalPileSupport
         UpdateCheckboxStatus()
         UpdateCheckboxStatusStoneC(ScGrid)
     End Sub
-    Dim IsDirty As Boolean = False
     Public Sub UpdateCheckboxStatus()
         IsDirty = False
         Dim N As Integer = CellGrid.Rows.Count

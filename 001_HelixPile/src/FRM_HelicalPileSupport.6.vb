@@ -119,10 +119,10 @@ Partial Public Class FRM_HelicalPileSupport
             Me.ValidationErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_Angle_Validated(sender As Object, e As EventArgs) Handles TXT_Angle.Validated
+    Private Sub TXT_Angle_Validated(sender As Object, e As EventArgs) Handles AngleTextBox.Validated
         ValidationErrors.SetError(sender, "")
     End Sub
-    Private Sub TXT_Angle_Validating(sender As Object, e As CancelEventArgs) Handles TXT_Angle.Validating
+    Private Sub TXT_Angle_Validating(sender As Object, e As CancelEventArgs) Handles AngleTextBox.Validating
         Dim xp As Double
         Dim mina As Double = 8
         Dim maxa As Double = 90

@@ -49,7 +49,7 @@ Partial Public Class FRM_HelicalPileSupport
         BellOptionCheckBox.Visible = UserCheckBox.Checked
     End Sub
 
-    Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
+    Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles OkButton.Click
         Select Case SectionComboBox.SelectedIndex
             Case PileType.Helical_Anchor
                 Call updateFormToPile(CellGrid, LayerTypeColumn)
@@ -97,7 +97,7 @@ Partial Public Class FRM_HelicalPileSupport
         Me.Hide()
 
     End Sub
-    Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles BTNCancel.Click
+    Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles CancelButton2.Click
         Me.Hide()
 
     End Sub
@@ -244,7 +244,7 @@ Partial Public Class FRM_HelicalPileSupport
         tHST.MyFins = PileFinModule.PileFinArrangement.CloneList(HelixStart.MyFins)
     End Sub
 
-    Private Sub RBTN_EditSection_Click(sender As Object, e As EventArgs) Handles RBTN_EditSection.Click
+    Private Sub RBTN_EditSection_Click(sender As Object, e As EventArgs) Handles EditSectionButton.Click
         Dim ixs As Integer
         Try
 
@@ -317,7 +317,7 @@ Partial Public Class FRM_HelicalPileSupport
         Call GraphicsUpdate()
     End Sub
 
-    Private Sub BTN_ToolLuV_Click(sender As Object, e As EventArgs) Handles BTN_ToolLuV.Click
+    Private Sub BTN_ToolLuV_Click(sender As Object, e As EventArgs) Handles ToolbarButton.Click
 
         Dim Lx As Integer = MainTabControl.Location.X + sender.Location.X + 26 + sender.Width
         Dim Ly As Integer = MainTabControl.Location.Y + SectionGroupBox.Location.Y + sender.Location.Y + 69
@@ -325,7 +325,7 @@ Partial Public Class FRM_HelicalPileSupport
         SoilContextMenu.Show(Me, Lx, Ly)
     End Sub
 
-    Private Sub VerySoftSoilLu20FtToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VerySoftSoilLu20FtToolStripMenuItem.Click, VerySoftSoilLu10FtToolStripMenuItem.Click, VerySoftSoilLu3MToolStripMenuItem.Click, VerySoftSoilLu6MToolStripMenuItem.Click
+    Private Sub VerySoftSoilLu20FtToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VerySoftSoilMenuItem.Click, SoilOptionTwoMenuItem.Click, SoilOptionThreeMenuItem.Click, SoilOptionFourMenuItem.Click
         Try
             Dim LUNB As Double = CDbl(sender.Tag)
             If CountryLookup.GeneralInfo().UnitSystem > 1 Then
@@ -338,11 +338,11 @@ Partial Public Class FRM_HelicalPileSupport
 
     End Sub
 
-    Private Sub CantileverK20ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CantileverK20ToolStripMenuItem.Click, CantileverK10ToolStripMenuItem.Click, CantileverK5ToolStripMenuItem.Click, CantileverK0ToolStripMenuItem.Click
+    Private Sub CantileverK20ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CantileverMenuItem.Click, CantileverOptionTwoMenuItem.Click, CantileverOptionThreeMenuItem.Click, CantileverOptionFourMenuItem.Click
         UnbracedTextBox.Text = sender.Tag
     End Sub
 
-    Private Sub BTN_kUnbraced_Click(sender As Object, e As EventArgs) Handles BTN_kUnbraced.Click
+    Private Sub BTN_kUnbraced_Click(sender As Object, e As EventArgs) Handles UnbracedButton.Click
 
         Dim Lx As Integer = MainTabControl.Location.X + sender.Location.X + 26 + sender.Width
         Dim Ly As Integer = MainTabControl.Location.Y + SectionGroupBox.Location.Y + sender.Location.Y + 69
@@ -357,7 +357,7 @@ Partial Public Class FRM_HelicalPileSupport
         Call GraphicsUpdate()
     End Sub
 
-    Private Sub BTN_ShowCalcs_Click(sender As Object, e As EventArgs) Handles BTN_ShowCalcs.Click
+    Private Sub BTN_ShowCalcs_Click(sender As Object, e As EventArgs) Handles ShowCalcsButton.Click
         If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).IsCalculated Then
             Try
 
@@ -380,7 +380,7 @@ Partial Public Class FRM_HelicalPileSupport
 
     End Sub
 
-    Private Sub DGV_PLATE_XML_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles DGV_PLATE_XML.CellContentClick
+    Private Sub DGV_PLATE_XML_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles PlateXmlGrid.CellContentClick
         If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).IsCalculated Then
             Try
 

@@ -68,32 +68,32 @@ Partial Public Class FRM_HelicalPileSupport
         GraphicsUpdate()
     End Sub
 
-    Private Sub NH_TXT_Lfree_Validated(ByVal A As Object, ByVal B As System.EventArgs) Handles NhLfreeTextBox.Validated
+    Private Sub NH_TXT_Lfree_Validated(ByVal A As Object, ByVal B As System.EventArgs) Handles FreeLengthTextBox3.Validated
 
         ValidationErrors.SetError(A, "")
 
     End Sub
-    Private Sub NH_TXT_Lfix_Validated(ByVal A As Object, ByVal B As System.EventArgs) Handles NhLfixTextBox.Validated
+    Private Sub NH_TXT_Lfix_Validated(ByVal A As Object, ByVal B As System.EventArgs) Handles FixedLengthTextBox2.Validated
 
         ValidationErrors.SetError(A, "")
 
     End Sub
-    Private Sub NH_TXT_Angle_Validated(ByVal A As Object, ByVal B As System.EventArgs) Handles NhAngleTextBox.Validated
+    Private Sub NH_TXT_Angle_Validated(ByVal A As Object, ByVal B As System.EventArgs) Handles AngleTextBox2.Validated
 
         ValidationErrors.SetError(A, "")
 
     End Sub
-    Private Sub NH_TXT_Z_Validated(ByVal A As Object, ByVal B As System.EventArgs) Handles NhZTextBox.Validated
+    Private Sub NH_TXT_Z_Validated(ByVal A As Object, ByVal B As System.EventArgs) Handles ZTextBox2.Validated
 
         ValidationErrors.SetError(A, "")
 
     End Sub
-    Private Sub NH_TXT_X_Validated(ByVal A As Object, ByVal B As System.EventArgs) Handles NhXTextBox.Validated
+    Private Sub NH_TXT_X_Validated(ByVal A As Object, ByVal B As System.EventArgs) Handles XTextBox2.Validated
 
         ValidationErrors.SetError(A, "")
 
     End Sub
-    Private Sub NH_TXT_Lfree_Validating(ByVal A As Object, ByVal B As System.ComponentModel.CancelEventArgs) Handles NhLfreeTextBox.Validating
+    Private Sub NH_TXT_Lfree_Validating(ByVal A As Object, ByVal B As System.ComponentModel.CancelEventArgs) Handles FreeLengthTextBox3.Validating
         Dim PropertyValue As Double
         Dim message As String
         Dim caption As String
@@ -154,7 +154,7 @@ Partial Public Class FRM_HelicalPileSupport
         End Try
 
     End Sub
-    Private Sub NH_TXT_Lfix_Validating(ByVal A As Object, ByVal B As System.ComponentModel.CancelEventArgs) Handles NhLfixTextBox.Validating
+    Private Sub NH_TXT_Lfix_Validating(ByVal A As Object, ByVal B As System.ComponentModel.CancelEventArgs) Handles FixedLengthTextBox2.Validating
         Dim PropertyValue As Double
         Dim message As String
         Dim caption As String
@@ -190,7 +190,7 @@ Partial Public Class FRM_HelicalPileSupport
         End Try
 
     End Sub
-    Private Sub NH_TXT_Z_Validating(ByVal A As Object, ByVal B As System.ComponentModel.CancelEventArgs) Handles NhZTextBox.Validating
+    Private Sub NH_TXT_Z_Validating(ByVal A As Object, ByVal B As System.ComponentModel.CancelEventArgs) Handles ZTextBox2.Validating
         Dim PropertyValue As Double
         Try
             ValidateNumber(A)
@@ -206,7 +206,7 @@ Partial Public Class FRM_HelicalPileSupport
         End Try
 
     End Sub
-    Private Sub NH_TXT_X_Validating(ByVal A As Object, ByVal B As System.ComponentModel.CancelEventArgs) Handles NhXTextBox.Validating
+    Private Sub NH_TXT_X_Validating(ByVal A As Object, ByVal B As System.ComponentModel.CancelEventArgs) Handles XTextBox2.Validating
         Dim PropertyValue As Double
         Try
             ValidateNumber(A)
@@ -222,7 +222,7 @@ Partial Public Class FRM_HelicalPileSupport
         End Try
 
     End Sub
-    Private Sub NH_TXT_Angle_Validating(ByVal A As Object, ByVal B As System.ComponentModel.CancelEventArgs) Handles NhAngleTextBox.Validating
+    Private Sub NH_TXT_Angle_Validating(ByVal A As Object, ByVal B As System.ComponentModel.CancelEventArgs) Handles AngleTextBox2.Validating
         Dim PropertyValue As Double
         Dim minvalue As Double = 8
         Dim maxvalue As Double = 90

@@ -15,21 +15,21 @@ Partial Public Class FRM_HelicalWizard
         _idealSelected = True
         UpdatePileSecDrawing()
     End Sub
-    Private Sub BTN_DataBase_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_DataBase.Click
+    Private Sub BTN_DataBase_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DataBaseButton.Click
         Dim BasePath As String = ""
         Me.OpenStandardManufacturer(BasePath)
         _idealSelected = True
     End Sub
-    Private Sub BTN_Magnum_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_Magnum.Click
+    Private Sub BTN_Magnum_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MagnumButton.Click
         Dim BasePath As String = "\Config\Standard_Manufacturers\HELICAL\Round\Plate_Type"
         Me.OpenStandardManufacturer(BasePath)
         _idealSelected = True
     End Sub
-    Private Sub BTN_RamJack_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_RamJack.Click
+    Private Sub BTN_RamJack_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RamJackButton.Click
         Dim BasePath As String = "\Config\Standard_Manufacturers\HELICAL\Tubular_Steel"
         Me.OpenStandardManufacturer(BasePath)
     End Sub
-    Private Sub BTN_CHANCE_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_CHANCE.Click
+    Private Sub BTN_CHANCE_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChanceButton.Click
         Dim BasePath As String = "\Config\Standard_Manufacturers\HELICAL\Round\Bell_Curve_Shape"
         Me.OpenStandardManufacturer(BasePath)
         _idealSelected = True
@@ -59,7 +59,7 @@ Partial Public Class FRM_HelicalWizard
 
     End Sub
 
-    Private Sub RB_TYPE_PIPE_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RB_TYPE_PIPE.Click
+    Private Sub RB_TYPE_PIPE_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TypePipeRadio.Click
         Dim h As Integer = Me.PileSectionComboBox.SelectedIndex
         If Me._items(h).SectionType = 1 Or Me._items(h).SectionType = BinaryResources.GetInt(3) Then
             Me._items(h).SectionType = CInt(Me._items(h).SectionType = 0)

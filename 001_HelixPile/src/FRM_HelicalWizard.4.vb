@@ -44,7 +44,7 @@ Partial Public Class FRM_HelicalWizard
         UpdatePileSecDrawing()
     End Sub
 
-    Private Sub BTN_ToolLuV_Click(sender As Object, e As EventArgs) Handles ToolLuVButton.Click
+    Private Sub BTN_ToolLuV_Click(sender As Object, e As EventArgs) Handles ToolButton.Click
 
         Dim x As Integer = WizardTabs.Location.X + sender.Location.X + BinaryResources.GetInt(26) + CallByName(sender, TextDecoder.Decode("", 59697), CallType.Get)
         Dim y As Integer = WizardTabs.Location.Y + SecondGroupBox.Location.Y + sender.Location.Y + BinaryResources.GetInt(69)
@@ -52,8 +52,8 @@ Partial Public Class FRM_HelicalWizard
         SoilContextMenu.Show(Me, x, y)
     End Sub
 
-    Private Sub VerySoftSoilLu20FtToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LuMenuItem1.Click, LuMenuItem2.Click, LuMenuItem3.Click,
-        LuMenuItem4.Click, LuMenuItem5.Click
+    Private Sub VerySoftSoilLu20FtToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VerySoftSoilLu20FtMenuItem.Click, VerySoftSoilMenuItemTwo.Click, VerySoftSoilMenuItemThree.Click,
+        VerySoftSoilMenuItemFour.Click, VerySoftSoilMenuItemFive.Click
 
         Try
 

@@ -172,7 +172,7 @@ Partial Public Class FRM_HelicalWizard
             CfaTypeCombo.SelectedIndex = 17
         End If
     End Sub
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles FirstButton.Click
         Dim L As Integer
 
         L = CmbCptList.SelectedIndex - 1
@@ -194,7 +194,7 @@ Partial Public Class FRM_HelicalWizard
             Next
         End If
     End Sub
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles Button3.Click
+    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles ThirdButton.Click
         Try
             Dim SPF As New FRM_SteelBeam_Mat
             If SPF.valFy > 8 Then
@@ -204,7 +204,7 @@ Partial Public Class FRM_HelicalWizard
 
         End Try
     End Sub
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
+    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles SecondButton.Click
         Try
             Dim SPF As New FRM_SteelBeam_Mat
             If SPF.valFy > 8 Then
@@ -273,13 +273,13 @@ Partial Public Class FRM_HelicalWizard
         End Select
     End Sub
 
-    Private Sub BTN_Ideal_Click(sender As Object, e As EventArgs) Handles BTN_Ideal.Click
+    Private Sub BTN_Ideal_Click(sender As Object, e As EventArgs) Handles IdealButton.Click
         Dim l0 As String
         l0 = "IEI"
         OpenStandardManufacturer(l0)
         _idealSelected = True
     End Sub
-    Private Sub BTN_ImportDuctilePipe1_Click(sender As Object, e As EventArgs) Handles BTN_ImportDuctilePipe1.Click
+    Private Sub BTN_ImportDuctilePipe1_Click(sender As Object, e As EventArgs) Handles ImportPipeButton.Click
         Dim Tdf As New FRM_DuctileIronPiles(_boundModel)
         If Tdf.GetVALS = True Then
             IdealLabel.Text = _boundModel.DES
@@ -291,7 +291,7 @@ Partial Public Class FRM_HelicalWizard
             MainTextBox.Text = 21
         End If
     End Sub
-    Private Sub BTN_EDIT_DCP_Click(sender As Object, e As EventArgs) Handles BTN_EDIT_DCP.Click
+    Private Sub BTN_EDIT_DCP_Click(sender As Object, e As EventArgs) Handles EditDcpButton.Click
         Dim L0 As Integer
         Dim L1 As Integer
         L0 = 0
@@ -312,7 +312,7 @@ Partial Public Class FRM_HelicalWizard
     End Sub
 
 
-    Private Sub BTN_MAP_Click(sender As Object, e As EventArgs) Handles BTN_MAP.Click
+    Private Sub BTN_MAP_Click(sender As Object, e As EventArgs) Handles MapButton.Click
         Dim FRM_MAP As New FRM_MapLocateNew(True, SoilParametersGeneration.GetAllLatLong)
         If FRM_MAP.GetVals = True Then
             LatLongValuesPassed = True

@@ -41,7 +41,7 @@ Partial Public Class FRM_ModSupport
 
     End Sub
 
-    Private Sub RBTN_EditSection_Click(sender As Object, e As EventArgs) Handles EditSectionButton.Click
+    Private Sub RBTN_EditSection_Click(sender As Object, e As EventArgs) Handles EditButton.Click
         Try
             Dim CurrentIndex As Integer = IndexComboBox.SelectedIndex
             CurrentIndex = Math.Max(CurrentIndex, NumericConstants.GetInt(1))
@@ -432,11 +432,11 @@ Partial Public Class FRM_ModSupport
         Me.CorrelationPicker.Invalidate()
     End Sub
 
-    Private Sub BTN_SlabPin_Click(sender As Object, e As EventArgs) Handles SlabPinButton.Click
+    Private Sub BTN_SlabPin_Click(sender As Object, e As EventArgs) Handles PinButton.Click
         Me.DepthNumericUpDown.Value = 0
     End Sub
 
-    Private Sub BTN_SlabFix_Click(sender As Object, e As EventArgs) Handles SlabFixButton.Click
+    Private Sub BTN_SlabFix_Click(sender As Object, e As EventArgs) Handles FixButton.Click
         Me.DepthNumericUpDown.Value = NumericConstants.GetInt(45)
     End Sub
 

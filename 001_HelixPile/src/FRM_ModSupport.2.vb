@@ -3,10 +3,7 @@ Partial Public Class FRM_ModSupport
 
     'Required by the Windows Form Designer
 
-    Public GetValues As Boolean = False
-    Dim _modeIndex As Integer = 0
 
-    Dim _isLoaded As Boolean = True
 
     Public Sub New(ByRef MyCurrentSP As Integer, ByVal MyStage As Integer, ByVal nSectionCur1 As Integer, ByRef ValuesAreChangedB As Boolean)
 

@@ -1,9 +1,6 @@
 Partial Public Class FRM_ModSupport
     Inherits System.Windows.Forms.Form
 
-    Dim GetValues As Boolean = False
-    Dim _modeIndex As Integer = 0
-    Dim _isLoaded As Boolean = True
 
     Public Sub New(ByRef SP As Object, MyStage As Integer, ByRef nSectionCur1 As Integer, ByRef ValuesAreChangedB As Boolean, OptEnableElev As Boolean, xMin As Double, xMax As Double, OptConsiderXlimits As Boolean, OptAllowAngleChangeSlabs As Boolean, ConnectionDescribe As String)
         Elegant.Ui.RibbonLicenser.LicenseKey = "YOUR-LICENSE-KEY"

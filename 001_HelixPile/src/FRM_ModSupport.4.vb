@@ -3,7 +3,7 @@ Partial Public Class FRM_ModSupport
 
 
     '***   ANCHORAGE Results
-    Private Sub UpdateResults(ByVal AncorageX As Support, ByVal i As Integer)
+    Private Sub UpdateResults(ByVal AncorageX As SoilReinforcement.Support, ByVal i As Integer)
 
         Dim AncPrecForce As Integer = CountryLookup.Project3D.GeneralInfo.RoundingDigits
         Dim AncPrecMoment As Integer = CountryLookup.Project3D.GeneralInfo.AncorageMomentPrecision
@@ -403,7 +403,7 @@ Partial Public Class FRM_ModSupport
 
 
     End Sub
-    Private Sub TXT_S_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles TXT_S.Validated
+    Private Sub TXT_S_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles STextBox.Validated
         ErrorNotifier.SetError(sender, "")
     End Sub
 #End Region

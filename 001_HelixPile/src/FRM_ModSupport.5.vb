@@ -6,7 +6,7 @@ Partial Public Class FRM_ModSupport
 
 #Region "general"
 
-    Private Sub TXT_S_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_S.Validating
+    Private Sub TXT_S_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles STextBox.Validating
         Try
             ValidatePositiveNumber(sender)
             Dim S = CDbl(sender.Text)
@@ -85,11 +85,11 @@ Partial Public Class FRM_ModSupport
         End Try
     End Sub
 
-    Private Sub TXT_Lfix_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_Lfix.Validated
+    Private Sub TXT_Lfix_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles LfixTextBox.Validated
         ErrorNotifier.SetError(sender, "")
     End Sub
 
-    Private Sub TXT_Lfix_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Lfix.Validating
+    Private Sub TXT_Lfix_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles LfixTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
             Dim Lfix = CDbl(sender.Text)
@@ -129,11 +129,11 @@ Partial Public Class FRM_ModSupport
         End Try
     End Sub
 
-    Private Sub TXT_K_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_K.Validated, KeyInputOne.Validated, KeyInputTwo.Validated
+    Private Sub TXT_K_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles KTextBox.Validated, KeyInputOne.Validated, KeyInputTwo.Validated
         ErrorNotifier.SetError(sender, "")
     End Sub
 
-    Private Sub TXT_K_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_K.Validating, KeyInputOne.Validating, KeyInputTwo.Validating
+    Private Sub TXT_K_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles KTextBox.Validating, KeyInputOne.Validating, KeyInputTwo.Validating
         Try
             ValidateNumber(sender)
             Dim K = CDbl(sender.Text)
@@ -144,11 +144,11 @@ Partial Public Class FRM_ModSupport
         End Try
     End Sub
 
-    Private Sub TXT_Prestress_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_Prestress.Validated
+    Private Sub TXT_Prestress_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrestressTextBox2.Validated
         ErrorNotifier.SetError(sender, "")
     End Sub
 
-    Private Sub TXT_Prestress_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_Prestress.Validating
+    Private Sub TXT_Prestress_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles PrestressTextBox2.Validating
         Try
             ValidateNumber(sender)
             Dim L = CDbl(sender.Text)
@@ -196,11 +196,11 @@ Partial Public Class FRM_ModSupport
         End Try
     End Sub
 
-    Private Sub TXT_LuH_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_LuH.Validated
+    Private Sub TXT_LuH_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles LuHTextBox.Validated
         ErrorNotifier.SetError(sender, "")
     End Sub
 
-    Private Sub TXT_LuH_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_LuH.Validating
+    Private Sub TXT_LuH_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles LuHTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
             Dim L = CDbl(sender.Text)
@@ -211,11 +211,11 @@ Partial Public Class FRM_ModSupport
         End Try
     End Sub
 
-    Private Sub TXT_LuV_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_LuV.Validated
+    Private Sub TXT_LuV_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles LuVTextBox.Validated
         ErrorNotifier.SetError(sender, "")
     End Sub
 
-    Private Sub TXT_LuV_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_LuV.Validating
+    Private Sub TXT_LuV_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles LuVTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
             Dim L = CDbl(sender.Text)
@@ -226,7 +226,7 @@ Partial Public Class FRM_ModSupport
         End Try
     End Sub
 
-    Private Sub TXT_Angle_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_Angle.Validated
+    Private Sub TXT_Angle_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles AngleTextBox.Validated
         ErrorNotifier.SetError(sender, "")
     End Sub
 

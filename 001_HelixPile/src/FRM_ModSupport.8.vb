@@ -3,7 +3,7 @@ Partial Public Class FRM_ModSupport
 
     'Erforderlich für den Windows Form-Designer
 
-    Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
+    Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles OkButton.Click
         If AppState.IsCalculated Then
             Dim Msg As String = "Support modification is not possible after analysis."
             Msg = Msg & vbCr & vbCr
@@ -26,7 +26,7 @@ Partial Public Class FRM_ModSupport
         Me.Hide()
     End Sub
 
-    Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles BTNCancel.Click
+    Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
         Me.Hide()
     End Sub
 End Class

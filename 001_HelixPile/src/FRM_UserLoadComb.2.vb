@@ -329,7 +329,7 @@ Partial Public Class FRM_UserLoadComb
     End Sub
 #Region "PileMinSettings"
 
-    Private Sub BTN_PILER_DEL_Click(sender As Object, e As EventArgs) Handles BTN_PILER_DEL.Click
+    Private Sub BTN_PILER_DEL_Click(sender As Object, e As EventArgs) Handles PileRDeleteButton.Click
 
         Dim i As Integer = PileRList.SelectedIndex
         If i < 0 Then
@@ -349,14 +349,14 @@ Partial Public Class FRM_UserLoadComb
         End Try
 
     End Sub
-    Private Sub BTN_PILER_ADD_Click(sender As Object, e As EventArgs) Handles BTN_PILER_ADD.Click
+    Private Sub BTN_PILER_ADD_Click(sender As Object, e As EventArgs) Handles PileRAddButton.Click
         Dim a As New PileResistanceFactors(0)
         a.PileType = 0
         _pileFactors.Add(a)
         PileRList.Items.Add(GetLstItemPiler(a))
     End Sub
 
-    Private Sub BTN_ADD_NEW_PILER_Click(sender As Object, e As EventArgs) Handles BTN_ADD_NEW_PILER.Click
+    Private Sub BTN_ADD_NEW_PILER_Click(sender As Object, e As EventArgs) Handles AddNewPileRButton.Click
     End Sub
 
 
@@ -398,7 +398,7 @@ Partial Public Class FRM_UserLoadComb
         Next
     End Sub
 
-    Private Sub DGV_PileR_CellValidating(sender As Object, e As DataGridViewCellValidatingEventArgs) Handles DGV_PileR.CellValidating
+    Private Sub DGV_PileR_CellValidating(sender As Object, e As DataGridViewCellValidatingEventArgs) Handles PileRGrid.CellValidating
         Dim i As Integer = PileRList.SelectedIndex
         If i < 0 Then
             Exit Sub
@@ -427,7 +427,7 @@ Partial Public Class FRM_UserLoadComb
 
     End Sub
 
-    Private Sub DGV_PileR_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles DGV_PileR.CellValidated
+    Private Sub DGV_PileR_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles PileRGrid.CellValidated
         Dim i As Integer = PileRList.SelectedIndex
         If i < 0 Then
             Exit Sub

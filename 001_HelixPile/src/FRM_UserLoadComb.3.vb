@@ -20,7 +20,7 @@ Partial Public Class FRM_UserLoadComb
         End If
     End Sub
 
-    Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CancelFormButton.Click
+    Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CancelButton.Click
         Me.Hide()
     End Sub
 
@@ -33,7 +33,7 @@ Partial Public Class FRM_UserLoadComb
     End Sub
 
     'обрабатываем список свай 	
-    Private Sub BTN_PILE_AASGTO_DEL_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AashtoDeleteButton.Click
+    Private Sub BTN_PILE_AASGTO_DEL_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PileAashtoDeleteButton.Click
         Dim ls = AashtoPileList.SelectedIndex
         'проверка первого уровня 
         If ls >= NumericConstants.GetInt(1) Then
@@ -55,7 +55,7 @@ Partial Public Class FRM_UserLoadComb
         End If
     End Sub
 
-    Private Sub BTN_PILE_AASHTO_ADD_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AashtoAddButton.Click
+    Private Sub BTN_PILE_AASHTO_ADD_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PileAashtoAddButton.Click
         Dim ls As New SoilCodeDefaults.PileResistanceFactor
 
         Select Case Me._aashtoPiles.Count
@@ -174,7 +174,7 @@ Partial Public Class FRM_UserLoadComb
         End If
     End Sub
 
-    Private Sub BTN_AASHTO_SETPILE_DEF_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AashtoSetDefaultsButton.Click
+    Private Sub BTN_AASHTO_SETPILE_DEF_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AashtoSetPileDefaultButton.Click
         Dim ls = AashtoPileList.SelectedIndex
         'проверка первого уровня +
         If ls >= NumericConstants.GetInt(1) Then

@@ -205,11 +205,11 @@ Partial Public Class FRM_UserLoadComb
         SoilReinfPanel.Visible = UseSoilReinfFSCheckBox.Checked
     End Sub
 
-    Private Sub CHK_UseSoilReinf_FS_GEO_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UseSoilReinfFsGeo.CheckedChanged
+    Private Sub CHK_UseSoilReinf_FS_GEO_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UseSoilReinfFSGeoCheckBox.CheckedChanged
         SoilReinfGeoPanel.Visible = UseSoilReinfFSCheckBox.Checked
     End Sub
 
-    Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNOK.Click
+    Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
         ' 0 = 0 evaluates to True, so this marks the dialog as confirmed.
         GetVals = 0 = 0
         ' Hiding ends ShowDialog in the constructor, and the form's controls can still be read by

@@ -104,10 +104,10 @@ Partial Friend Class FootingDesignForm
             InputErrorProvider.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_Bx_Validated(sender As Object, e As System.EventArgs) Handles BxTextBox1.Validated, BxTextBox2.Validated, BxTextBox3.Validated, BxTextBox4.Validated
+    Private Sub TXT_Bx_Validated(sender As Object, e As System.EventArgs) Handles BxTextBox1.Validated, BxTextBox2.Validated, BxValueTextBox.Validated, BxTextBox.Validated
         InputErrorProvider.SetError(sender, "")
     End Sub
-    Private Sub TXT_Bx_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles BxTextBox3.Validating, BxTextBox4.Validating, BxTextBox1.Validating, BxTextBox2.Validating
+    Private Sub TXT_Bx_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles BxValueTextBox.Validating, BxTextBox.Validating, BxTextBox1.Validating, BxTextBox2.Validating
         Try
             ValidatePositiveNumber(sender)
             Dim myTEXT As Double = CDbl(sender.Text)
@@ -116,10 +116,10 @@ Partial Friend Class FootingDesignForm
             InputErrorProvider.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_Dx_Validated(sender As Object, e As System.EventArgs) Handles DxTextBox1.Validated, DxTextBox2.Validated, DxTextBox3.Validated
+    Private Sub TXT_Dx_Validated(sender As Object, e As System.EventArgs) Handles DxMaxTextBox.Validated, DxMinTextBox.Validated, DxTextBox.Validated
         InputErrorProvider.SetError(sender, "") : Dim u = CStr(sender.Text)
     End Sub
-    Private Sub TXT_Dx_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles DxTextBox1.Validating, DxTextBox2.Validating, DxTextBox3.Validating
+    Private Sub TXT_Dx_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles DxMaxTextBox.Validating, DxMinTextBox.Validating, DxTextBox.Validating
 
         Try
             ValidatePositiveNumber(sender)

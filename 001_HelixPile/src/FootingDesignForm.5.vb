@@ -104,7 +104,7 @@ Partial Friend Class FootingDesignForm
         FormLocalizer.InitFormLocale(Me)
     End Sub
 
-    Private Sub BTN_ADD_PILE_Click(sender As Object, e As EventArgs) Handles BTN_ADD_PILE.Click
+    Private Sub BTN_ADD_PILE_Click(sender As Object, e As EventArgs) Handles AddPileButton.Click
         Dim i As Integer
         _footing.AddPile(CountryLookup.DesignSections(SectionIndex), CountryLookup.Project3D)
         PilesGrid.Rows.Add()
@@ -251,7 +251,7 @@ Partial Friend Class FootingDesignForm
     End Sub
 
 
-    Private Sub BTN_EDIT_USER_PTS_Click(sender As Object, e As EventArgs) Handles BTN_EDIT_USER_PTS.Click
+    Private Sub BTN_EDIT_USER_PTS_Click(sender As Object, e As EventArgs) Handles EditUserPointsButton.Click
         Dim y As New HelixPile.FRM_EditSurfaceLine(Me._footing.UserPerimeter)
     End Sub
     Private Sub CBX_LoadingType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles LoadingTypeComboBox.SelectedIndexChanged
@@ -446,7 +446,7 @@ Partial Friend Class FootingDesignForm
         Me.Refresh()
     End Sub
 
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles BTN_ADD_AREALOAD.Click
+    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles AreaLoadsButton.Click
         Dim al As New AreaLoads.AreaLoad(nStages)
         Dim jg As New HelixPile.FRM_AreaLoad(al, _formIndex)
         If jg.GetVals Then

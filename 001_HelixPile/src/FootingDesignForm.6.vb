@@ -223,7 +223,7 @@ Partial Friend Class FootingDesignForm
         End If
 
     End Sub
-    Private Sub BTN_REGEN_REINF_Click(sender As Object, e As EventArgs) Handles RegenerateReinforcementButton.Click
+    Private Sub BTN_REGEN_REINF_Click(sender As Object, e As EventArgs) Handles RegenReinforcementButton.Click
         Me._footing.SlabStrips.Clear()
         If Me._footing.SlabDesignData.BottomPrimary.C = 0 Then Me._footing.SlabDesignData.SetDefaultPreferredReinforcements(CountryLookup.GeneralInfo())
         If Me._footing.Shape = 0 Then

@@ -3,7 +3,7 @@ Imports System.ComponentModel
 Partial Class FootingDesignForm
     Inherits Form
 
-    Private Sub CBX_RTop_Validating(sender As Object, e As CancelEventArgs) Handles RTopComboBox.Validating, die.Validating, dio.Validating, diy.Validating
+    Private Sub CBX_RTop_Validating(sender As Object, e As CancelEventArgs) Handles RTopComboBox.Validating, die.Validating, dio.Validating, RTopTextBox.Validating
         Try
             Dim txt As String = sender.Text
             Dim itm As String
@@ -47,7 +47,7 @@ Partial Class FootingDesignForm
         End Try
     End Sub
 
-    Private Sub TXT_CtopYY_Validating(sender As Object, e As CancelEventArgs) Handles dit.Validating
+    Private Sub TXT_CtopYY_Validating(sender As Object, e As CancelEventArgs) Handles CTopTextBox.Validating
         Try
             Me.ValidateNumber(sender)
             Dim rdx As Double = sender.Value
@@ -74,12 +74,12 @@ Partial Class FootingDesignForm
         Me.InputErrorProvider.SetError(sender, "")
     End Sub
 
-    Private Sub BTN_RegenDefaultR_Click(sender As Object, e As EventArgs) Handles djb.Click
+    Private Sub BTN_RegenDefaultR_Click(sender As Object, e As EventArgs) Handles RegenDefaultButton.Click
         Me._footing.SlabDesignData.SetDefaultPreferredReinforcements(GeneralInfo)
         UpdateSlabStripFormData(Me._footing)
         Exit Sub
     End Sub
-    Private Sub BTN_RegenStripReinforcements_Click(sender As Object, e As EventArgs) Handles djc.Click
+    Private Sub BTN_RegenStripReinforcements_Click(sender As Object, e As EventArgs) Handles RegenStripReinforcementsButton.Click
         SlabStripModule.SlabStripGenerator.PassStandardReinforcements(Me._footing)
         Me.EmbedCheckBox.Checked = True
         UpdateDVG_SlabStrips(Me.SlabStripGrid, Me._footing)
@@ -140,7 +140,7 @@ Partial Class FootingDesignForm
         Next
         dvg.ResumeLayout()
     End Sub
-    Private Sub TXT_Ctop_xx_Validated(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles dhz.Validating, dij.Validating, dit.Validating
+    Private Sub TXT_Ctop_xx_Validated(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles dhz.Validating, dij.Validating, CTopTextBox.Validating
     End Sub
 
     Private Sub CBX_PileCapStripMode_SelectedIndexChanged(sender As Object, e As EventArgs) Handles DesignCodeCombo.SelectedIndexChanged
@@ -240,7 +240,7 @@ Partial Class FootingDesignForm
 
         End Try
     End Sub
-    Private Sub BTN_REGEN_PLACED_R_Click(sender As Object, e As EventArgs) Handles dkl.Click
+    Private Sub BTN_REGEN_PLACED_R_Click(sender As Object, e As EventArgs) Handles RegenPlacedButton.Click
         SlabStripModule.SlabStripGenerator.GenerateFootingCapBars(Me._footing, Project3D.GeneralInfo)
         UpdateDVG_SlabStrips(Me.SlabStripGrid, Me._footing)
     End Sub
@@ -277,7 +277,7 @@ Partial Class FootingDesignForm
             Me.InputErrorProvider.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub BTN_MATCH_PILE_LENGTHS_Click(sender As Object, e As EventArgs) Handles dkk.Click
+    Private Sub BTN_MATCH_PILE_LENGTHS_Click(sender As Object, e As EventArgs) Handles MatchPileLengthsButton.Click
         If Me._footing.Piles.Count > 1 Then
             Dim l_m As Double = Me.PilesGrid.Item(2, 0).Value
             Dim rcx As Integer = Me._footing.Piles.Count - 1
@@ -291,7 +291,7 @@ Partial Class FootingDesignForm
             Next
         End If
     End Sub
-    Private Sub BTN_MatchUnbraced_Click(sender As Object, e As EventArgs) Handles dll.Click
+    Private Sub BTN_MatchUnbraced_Click(sender As Object, e As EventArgs) Handles MatchUnbracedButton.Click
         If Me._footing.Piles.Count > 1 Then
             Dim s As Integer = 0
             Dim rcx As Integer = Me._footing.Piles.Count - 1
@@ -304,7 +304,7 @@ Partial Class FootingDesignForm
             Next
         End If
     End Sub
-    Private Sub BTN_MATCH_EMBED_Click(sender As Object, e As EventArgs) Handles dkj.Click
+    Private Sub BTN_MATCH_EMBED_Click(sender As Object, e As EventArgs) Handles MatchEmbedButton.Click
         If Me._footing.Piles.Count > 1 Then
             Dim c1 As Integer = Me.PilesGrid.Columns.IndexOf(Me.EmbedmentColumn)
             Dim c2 As Integer = Me.PilesGrid.Columns.IndexOf(Me.StripSelectColumn)

@@ -3,7 +3,7 @@ Partial Public Class SoilData
 
 #Region "Form Control"
 
-    Private Sub BTNOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNOk.Click
+    Private Sub BTNOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OkButton.Click
         Dim IsSame As Boolean = True
         Dim i As Integer
         Dim IsChanged As Boolean = False
@@ -72,7 +72,7 @@ Partial Public Class SoilData
 
     End Sub
 
-    Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNCancel.Click
+    Private Sub BTNCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CancelButton.Click
         Me.Hide()
     End Sub
 
@@ -198,7 +198,7 @@ Partial Public Class SoilData
 
     End Sub
 
-    Private Sub LooseSand05ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LooseSand05ToolStripMenuItem.Click
+    Private Sub LooseSand05ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LooseSand05MenuItem.Click
         Dim index As Integer = LayerListBox.SelectedIndex + 1
         Dim mvalue As Double
 
@@ -208,7 +208,7 @@ Partial Public Class SoilData
         Me._layers(index).ModulusExponent = mvalue
     End Sub
 
-    Private Sub MediumSand045ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MediumSand045ToolStripMenuItem.Click
+    Private Sub MediumSand045ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MediumSand045MenuItem.Click
         Dim index As Integer = LayerListBox.SelectedIndex + 1
         Dim mvalue As Double
 
@@ -218,7 +218,7 @@ Partial Public Class SoilData
         Me._layers(index).ModulusExponent = mvalue
     End Sub
 
-    Private Sub DenseSand040ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DenseSand040ToolStripMenuItem.Click
+    Private Sub DenseSand040ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DenseSand040MenuItem.Click
         Dim index As Integer = LayerListBox.SelectedIndex + 1
         Dim mvalue As Double
 
@@ -229,7 +229,7 @@ Partial Public Class SoilData
         Me._layers(index).ModulusExponent = mvalue
     End Sub
 
-    Private Sub LooseSandAndGravel045ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LooseSandAndGravel045ToolStripMenuItem.Click
+    Private Sub LooseSandAndGravel045ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LooseSandAndGravel045MenuItem.Click
         Dim index As Integer = LayerListBox.SelectedIndex + 1
         Dim mvalue As Double
 
@@ -239,7 +239,7 @@ Partial Public Class SoilData
         Me._layers(index).ModulusExponent = mvalue
     End Sub
 
-    Private Sub MediumDenseSandAndGravel040ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MediumDenseSandAndGravel040ToolStripMenuItem.Click
+    Private Sub MediumDenseSandAndGravel040ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MediumDenseSandAndGravel040MenuItem.Click
         Dim index As Integer = LayerListBox.SelectedIndex + 1
         Dim mvalue As Double
 
@@ -249,7 +249,7 @@ Partial Public Class SoilData
         Me._layers(index).ModulusExponent = mvalue
     End Sub
 
-    Private Sub DenseSandAndGravel035ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DenseSandAndGravel035ToolStripMenuItem.Click
+    Private Sub DenseSandAndGravel035ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DenseSandAndGravel035MenuItem.Click
         Dim index As Integer = LayerListBox.SelectedIndex + 1
         Dim mvalue As Double
 
@@ -259,7 +259,7 @@ Partial Public Class SoilData
         Me._layers(index).ModulusExponent = mvalue
     End Sub
 
-    Private Sub NCClay10ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles NCClay10ToolStripMenuItem.Click
+    Private Sub NCClay10ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles NcClay10MenuItem.Click
         Dim index As Integer = LayerListBox.SelectedIndex + 1
         Dim mvalue As Double
 
@@ -269,7 +269,7 @@ Partial Public Class SoilData
         Me._layers(index).ModulusExponent = mvalue
     End Sub
 
-    Private Sub OCClayToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OCClayToolStripMenuItem.Click
+    Private Sub OCClayToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OcClayMenuItem.Click
 
     End Sub
 
@@ -280,7 +280,7 @@ Partial Public Class SoilData
         SoilContextMenu.Show(Me, BTN_EST_exp.Width + 65 + BTN_EST_Eqc.Left + BTN_EST_Eqc.Width, BTN_EST_exp.Height + BTN_EST_exp.Top + 13)
     End Sub
 
-    Private Sub SandAndGravel0ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SandAndGravel0ToolStripMenuItem.Click
+    Private Sub SandAndGravel0ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SandAndGravel0MenuItem.Click
         Dim index As Integer = LayerListBox.SelectedIndex + 1
         Dim mvalue As Double
 
@@ -290,7 +290,7 @@ Partial Public Class SoilData
 
     End Sub
 
-    Private Sub Clays1ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Clays1ToolStripMenuItem.Click
+    Private Sub Clays1ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Clays1MenuItem.Click
         Dim index As Integer = LayerListBox.SelectedIndex + 1
         Dim mvalue As Double
 

@@ -149,7 +149,7 @@ Partial Public Class SoilData
         TransferSoiltoPanel(Index)
     End Sub
 
-    Private Sub FRFRcvFRpeakFRcv13ToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles FRFRcvFRpeakFRcv13ToolStripMenuItem.Click, FRFRcvFRpeakFRcvToolStripMenuItem2.Click, FRFRcvFRpeakFRcvToolStripMenuItem3.Click
+    Private Sub FRFRcvFRpeakFRcv13ToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles FrFrcvMenuItem.Click, FrFrcvSecondMenuItem.Click, FrFrcvThirdMenuItem.Click
         Dim u As Double
         Dim TXT As String
         Dim Index As Integer
@@ -196,7 +196,7 @@ Partial Public Class SoilData
         End If
     End Sub
 
-    Private Sub MN_FRcv1_Click(sender As Object, e As System.EventArgs) Handles MN_FRcv1.Click, MN_FRcv2.Click, MN_FRcv3.Click, MN_FRcv4.Click
+    Private Sub MN_FRcv1_Click(sender As Object, e As System.EventArgs) Handles FrcvOneMenuItem.Click, FrcvTwoMenuItem.Click, FrcvThreeMenuItem.Click, FrcvFourMenuItem.Click
         Dim Value_Filled_INPUT As Double
         Dim Index As Integer
         Dim CancelArgs As System.ComponentModel.CancelEventArgs
@@ -210,7 +210,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub CNTM_FrCV_Clay1_Click(sender As Object, e As System.EventArgs) Handles CNTM_FrCV_Clay1.Click
+    Private Sub CNTM_FrCV_Clay1_Click(sender As Object, e As System.EventArgs) Handles FrCvClay1MenuItem.Click
         Try
             Dim EstimatedFrcv As Double
             Dim PI, Frcv As Double
@@ -275,7 +275,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub MN_FRpeak_Bolton_Click(sender As Object, e As System.EventArgs) Handles MN_FRpeak_Bolton.Click
+    Private Sub MN_FRpeak_Bolton_Click(sender As Object, e As System.EventArgs) Handles FrPeakBoltonMenuItem.Click
         Dim Value As Double
         Dim Message As String
         Dim Field As Integer

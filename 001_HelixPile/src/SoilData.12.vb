@@ -1,7 +1,7 @@
 Partial Public Class SoilData
     Inherits System.Windows.Forms.Form
 
-    Private Sub MN_FRpeak_Ralnelor_Click(sender As Object, e As EventArgs) Handles mpk.Click
+    Private Sub MN_FRpeak_Ralnelor_Click(sender As Object, e As EventArgs) Handles FrPeakRalnelorMenuItem.Click
         Dim dr As Double
         Dim BNM As String
         Dim MessN As Integer
@@ -40,7 +40,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub BTN_FRpeak_Estimate_Click(sender As Object, e As EventArgs) Handles mtu.Click
+    Private Sub BTN_FRpeak_Estimate_Click(sender As Object, e As EventArgs) Handles FRpeakEstimateButton.Click
         Dim PX As Integer = Me.MainTabs.Location.X + sender.Parent.Location.X + 3 + sender.Location.X
         Dim PY As Integer = Me.MainTabs.Location.Y + Me.EstimateSection.Location.Y + sender.Parent.Location.Y + 69
         If SoilTypeComboBox.SelectedIndex Then
@@ -50,7 +50,7 @@ Partial Public Class SoilData
         End If
     End Sub
 
-    Private Sub MN_FRpeak_EstClay_Click(sender As Object, e As EventArgs) Handles mps.Click
+    Private Sub MN_FRpeak_EstClay_Click(sender As Object, e As EventArgs) Handles FrPeakEstClayMenuItem.Click
         Dim de As System.ComponentModel.CancelEventArgs
         Dim frr As Double
         Try
@@ -63,7 +63,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub BTN_Su_Estimate_Click(sender As Object, e As EventArgs) Handles mts.Click
+    Private Sub BTN_Su_Estimate_Click(sender As Object, e As EventArgs) Handles SuEstimateButton.Click
         Dim PX As Integer = Me.MainTabs.Location.X + sender.Parent.Location.X + 3 + sender.Location.X
         Dim PY As Integer = Me.MainTabs.Location.Y + Me.EstimateSection.Location.Y + sender.Parent.Location.Y + 69
         If SoilTypeComboBox.SelectedIndex = 0 Then
@@ -83,7 +83,7 @@ Partial Public Class SoilData
         End If
     End Sub
 
-    Private Sub MN_Su_Est_Cone15_Click(sender As Object, e As EventArgs) Handles mpm.Click
+    Private Sub MN_Su_Est_Cone15_Click(sender As Object, e As EventArgs) Handles SuEstCone15MenuItem.Click
         Dim qc, Su As Double
         Dim MessN As Integer = 0
         Dim BNM, BNM1, BNM2 As String

@@ -10,7 +10,7 @@ Partial Public Class SoilData
 
 
 #Region "Click sul bottone Stime Su,PI e OCR"
-    Private Sub MN_Su_Est_OCR_PI_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MN_Su_Est_OCR_PI.Click
+    Private Sub MN_Su_Est_OCR_PI_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SuEstOcrPiMenuItem.Click
         Dim n As Integer = BinaryResources.GetInt(0)
         Dim Titolo As String = TextDecoder.Decode("Error Dimensions", 62400)
         Dim xSVmin As Double
@@ -75,7 +75,7 @@ Partial Public Class SoilData
 
 
 #Region "Click sul bottone Stime DR"
-    Private Sub BTN_DR_Estimate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTN_DR_EstimateCorrelations.Click
+    Private Sub BTN_DR_Estimate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DrEstimateButton.Click
         Dim X As Integer = MainTabControl.Location.X + TBP_SandN.Location.X + CallByName(CallByName(sender, TextDecoder.Decode("Parent", 62877), CallType.Get), TextDecoder.Decode("Left", 60222), CallType.Get) + BinaryResources.GetInt(3) + CallByName(sender, TextDecoder.Decode("Left", 59916), CallType.Get)
         Dim Y As Integer = MainTabControl.Location.Y + TBP_SandN.Location.Y + CallByName(CallByName(sender, TextDecoder.Decode("Parent", 62877), CallType.Get), TextDecoder.Decode("Top", 58719), CallType.Get) + BinaryResources.GetInt(69)
         If SoilTypeComboBox.SelectedIndex <> BinaryResources.GetInt(0) Then
@@ -103,7 +103,7 @@ Partial Public Class SoilData
 
 #Region "Click sul bottone Stime DR/N60"
 
-    Private Sub MN_DR_EstN60_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MN_DR_EstN60.Click
+    Private Sub MN_DR_EstN60_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DrEstN60MenuItem.Click
         Dim n As Integer = BinaryResources.GetInt(0)
         Dim Msg As String = Nothing
         Dim Titolo As String
@@ -154,7 +154,7 @@ Partial Public Class SoilData
 #End Region
 
 #Region "Click sul bottone Stime DR/Qc"
-    Private Sub MN_DR_EstOCQc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MN_DR_E_q.Click
+    Private Sub MN_DR_EstOCQc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DrEstOcQcMenuItem.Click
         Dim n As Integer = BinaryResources.GetInt(0)
         Dim MsgB As String
         Dim MsgA As String
@@ -210,7 +210,7 @@ Partial Public Class SoilData
 
 
 #Region "Click sul bottone Stime DR/Qc"
-    Private Sub MN_DR_EstNCqc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MN_DR_qC.Click
+    Private Sub MN_DR_EstNCqc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DrEstNcQcMenuItem.Click
         Dim n As Integer = BinaryResources.GetInt(1)
         Dim MsgB As String
         Dim MsgA As String

@@ -73,7 +73,7 @@ Partial Public Class SoilData
     End Sub
 #End Region
 #Region "Pile Bond"
-    Private Sub FromGraphsToolStripMenuItem_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles BondFromGraphsMenuItem.Click
+    Private Sub FromGraphsToolStripMenuItem_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles FromGraphsMenuItem.Click
         Dim nr As Integer = 1
         Dim secure As String = "LDD: Pile Longitudinal Dimension [m]"
         Dim PileLength As Double
@@ -107,7 +107,7 @@ Partial Public Class SoilData
             F.Dispose()
         Catch : End Try
     End Sub
-    Private Sub FromBustamente_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles BondBustamenteMenuItem.Click
+    Private Sub FromBustamente_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles BustamenteMenuItem.Click
         Dim nr As Integer = 1
         Dim secure As String = "LDD: Pile Longitudinal Dimension [m]"
         Dim L As Double
@@ -142,7 +142,7 @@ Partial Public Class SoilData
             F.Dispose()
         Catch : End Try
     End Sub
-    Private Sub FHWA2003PressuremeterToolStripMenuItem_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles BondFhwa2003MenuItem.Click
+    Private Sub FHWA2003PressuremeterToolStripMenuItem_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles Fhwa2003MenuItem.Click
         Dim Lp As Double, RoundedQS As Double
         Dim NR As Integer = 1
         Dim Secure As String = "LDD: Pile Longitudinal Dimension [m]"

@@ -23,7 +23,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub EFromDRToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EFromDRToolStripMenuItem.Click
+    Private Sub EFromDRToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EFromDrMenuItem.Click
         Dim errortext As String
         Dim eer1 = "Επιλέξτε ........"
         Dim tabs As Integer
@@ -59,7 +59,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub EuSuWithPIOCRToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EuSuWithPIOCRToolStripMenuItem.Click
+    Private Sub EuSuWithPIOCRToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EuSuWithPiocrMenuItem.Click
         Dim tabs As Integer = 0
         Dim errortext As String
         Dim eer1 = "Επιλέξτε ........"
@@ -151,7 +151,7 @@ Partial Public Class SoilData
         End If
     End Sub
 
-    Private Sub ClaySoftV04ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ClaySoftV04ToolStripMenuItem.Click, ClayMediumToolStripMenuItem.Click, ClayStiffToolStripMenuItem.Click, ClayVeryStiffToolStripMenuItem.Click, ClayHardToolStripMenuItem.Click
+    Private Sub ClaySoftV04ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ClaySoftV04MenuItem1.Click, ClaySoftV04MenuItem2.Click, ClaySoftV04MenuItem3.Click, ClaySoftV04MenuItem4.Click, ClaySoftV04MenuItem5.Click
         Try
             Dim tabs = Me.LayerListBox.SelectedIndex
             Dim vs = CDbl(sender.Tag)
@@ -164,7 +164,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub Gravel001CmsecToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles Gravel001CmsecToolStripMenuItem.Click, SandPermeabilityToolStripMenuItem.Click, SiltySandPermeabilityToolStripMenuItem.Click, SiltPermeabilityToolStripMenuItem.Click, ClayeySiltPermeabilityToolStripMenuItem.Click, ClayPermeabilityToolStripMenuItem.Click
+    Private Sub Gravel001CmsecToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles GravelCmsecMenuItem1.Click, GravelCmsecMenuItem2.Click, GravelCmsecMenuItem3.Click, GravelCmsecMenuItem4.Click, GravelCmsecMenuItem5.Click, GravelCmsecMenuItem6.Click
         Try
             Dim Kz = CDbl(sender.Tag)
             Dim ab As Double = 241

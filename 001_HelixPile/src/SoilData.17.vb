@@ -3,7 +3,7 @@ Partial Public Class SoilData
 
     '///////basic information
 
-    Private Sub EFromNsptToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles mrd.Click
+    Private Sub EFromNsptToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EFromNsptMenuItem.Click
         '///////// U s i n g   N s p t ===============================================================================
         If SoilTypeComboBox.SelectedIndex = BinaryResources.GetInt(0) Then
             MsgBox(My.Resources.str_msg_ENspt_seabeddepth, vbOKOnly, Title:=sMsgBoxCaption)
@@ -30,7 +30,7 @@ Partial Public Class SoilData
         End If
     End Sub
 
-    Private Sub EFromQcToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles mre.Click
+    Private Sub EFromQcToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EFromQcMenuItem.Click
         '///////// U s i n g   Q c ===============================================================================
         If SoilTypeComboBox.SelectedIndex = BinaryResources.GetInt(16) Then
             MsgBox(My.Resources.str_msg_EQc_customsoil, vbOKOnly, Title:=sMsgBoxCaption)
@@ -51,7 +51,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub E25NsptMPaToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles mrf.Click
+    Private Sub E25NsptMPaToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles E25NsptMpaMenuItem.Click
         Try
             Dim r As Integer, Esoil As Double
             r = LayerListBox.SelectedIndex + BinaryResources.GetInt(0)
@@ -100,7 +100,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub Eur3XEloadToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles mrj.Click
+    Private Sub Eur3XEloadToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles Eur3XEloadMenuItem.Click
         Try
             Dim r As Integer = LayerListBox.SelectedIndex + BinaryResources.GetInt(0)
             Dim Eur As Double = CDbl(sender.Tag)
@@ -128,7 +128,7 @@ Partial Public Class SoilData
         AtmMenu.Show(Me, BinaryResources.GetInt(76) + AtmButton.Left + AtmButton.Width + BinaryResources.GetInt(1087), AtmSection.Top + AtmButton.Top + BinaryResources.GetInt(1519))
     End Sub
 
-    Private Sub AtmToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles mrl.Click
+    Private Sub AtmToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AtmMenuItem.Click
         Dim Pa As Double
         Try
             Dim r As Integer
@@ -173,7 +173,7 @@ Partial Public Class SoilData
         SecondaryContextMenu.Show(Me, p1, p2)
     End Sub
 
-    Private Sub BTN_c_Estimate_Click(sender As Object, e As EventArgs) Handles mtt.Click
+    Private Sub BTN_c_Estimate_Click(sender As Object, e As EventArgs) Handles CEstimateButton.Click
         Dim p1, p2 As Integer
         'determine location
         p1 = MainTabs.Location.X + sender.Parent.Left + BinaryResources.GetInt(3) + sender.Left
@@ -201,11 +201,11 @@ Partial Public Class SoilData
 
     End Sub
 
-    Private Sub BNT_Copy_Click(sender As Object, e As EventArgs) Handles mtn.Click
+    Private Sub BNT_Copy_Click(sender As Object, e As EventArgs) Handles CopyButton.Click
         _copiedIndex = LayerListBox.SelectedIndex + BinaryResources.GetInt(0)
     End Sub
 
-    Private Sub BNT_Paste_Click(sender As Object, e As EventArgs) Handles mto.Click
+    Private Sub BNT_Paste_Click(sender As Object, e As EventArgs) Handles PasteButton.Click
         Dim i As Integer
         Dim msgtt As String
         Try

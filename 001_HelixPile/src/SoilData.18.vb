@@ -94,7 +94,7 @@ Partial Public Class SoilData
             Call FormLocalizer.InitToolMenuItem(objMenu, Me.Name)
         Next
     End Sub
-    Private Sub PL_NSPT1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PlNspt1MenuItem.Click, PlNspt2MenuItem.Click, PlNspt3MenuItem.Click
+    Private Sub PL_NSPT1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PlNsptMenuItem.Click, PlNspt2MenuItem.Click, PlNspt3MenuItem.Click
         Dim soilIndex As Integer = LayerListBox.SelectedIndex + 0
         If soilIndex < 0 Then Exit Sub
         Dim bearTypeIndex As Integer
@@ -139,7 +139,7 @@ Partial Public Class SoilData
 
 
     End Sub
-    Private Sub RB_Clay_EU_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ClayEuRadioButton2.CheckedChanged, ClayEuRadioButton1.CheckedChanged
+    Private Sub RB_Clay_EU_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ClayUsRadio.CheckedChanged, ClayEuRadio.CheckedChanged
         Dim b1 = False
         Dim b2 = False
         Try
@@ -155,7 +155,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub RB_Clay_EU_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ClayEuRadioButton2.Click, ClayEuRadioButton1.Click
+    Private Sub RB_Clay_EU_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ClayUsRadio.Click, ClayEuRadio.Click
         Try
             Dim index = LayerListBox.SelectedIndex + 0
             Dim t As Integer = sender.tag
@@ -190,7 +190,7 @@ Partial Public Class SoilData
         LeftPanel.Width = Me.Width - 26
         Me.Refresh()
     End Sub
-    Private Sub BTN_ResetToRankine_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ResetToRankineButton.Click
+    Private Sub BTN_ResetToRankine_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ResetRankineButton.Click
         Dim msg As String
         Dim ttl As String
         If UnitConversions.StageCount = 0 Then

@@ -1,7 +1,7 @@
 Partial Public Class SoilData
     Inherits Form
 
-    Private Sub BTN_DeleteALl_Click(a As Object, b As EventArgs) Handles BTN_DeleteALl.Click
+    Private Sub BTN_DeleteALl_Click(a As Object, b As EventArgs) Handles DeleteAllButton.Click
         EarthPressure.SoilLayer2.RedimPreserve(_layers, 1)
         _indexList.RemoveRange(2, _indexList.Count - 2)
         LayerListBox.Items.Clear()
@@ -109,7 +109,7 @@ Partial Public Class SoilData
         _layers(so).RockDoNotUseQu = RockUseCheckBox.Checked
     End Sub
 
-    Private Sub Est_KlateralSandsTool_Click(a As Object, b As EventArgs) Handles EST_ModifiedReese.Click, SimpleModifiedReeseMethodToolStripMenuItem.Click, ByYousefiSadrabadiAndTinjumToolStripMenuItem.Click, ByRollinsAndBrownToolStripMenuItem.Click, BySchnerToolStripMenuItem.Click, ByArchibaldAndTerzaghiToolStripMenuItem.Click
+    Private Sub Est_KlateralSandsTool_Click(a As Object, b As EventArgs) Handles KlateralMenuItemOne.Click, KlateralMenuItemTwo.Click, KlateralMenuItemThree.Click, KlateralMenuItemFour.Click, KlateralMenuItemFive.Click, KlateralMenuItemSix.Click
         Dim t As Double = a.Tag 'kreese value which is PSI/in in imperial units
         If CountryLookup.GeneralInfo().UnitSystem > 1 Then   'if metric then 
             Dim cvt = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(0), UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1))
@@ -122,7 +122,7 @@ Partial Public Class SoilData
     Private Sub BTN_EST_Kreese_Click(a As Object, b As EventArgs) Handles EstKreeseButton.Click
         MainContextMenu.Show(Me, RadioGroupFour.Left + EstKreeseButton.Location.X + 76 + 38, RadioGroupFour.Top + EstKreeseButton.Location.Y + 435)
     End Sub
-    Private Sub SoftClays002ToolStripMenuItem_Click(a As Object, b As EventArgs) Handles SoftClays002ToolStripMenuItem.Click, RollinsEtAl2005ToolStripMenuItem.Click, LLoydSiteToolStripMenuItem.Click, IleoVToolStripMenuItem.Click, GoldenIVToolStripMenuItem.Click
+    Private Sub SoftClays002ToolStripMenuItem_Click(a As Object, b As EventArgs) Handles SoftClays002MenuItem.Click, SoftClaysSecondMenuItem.Click, SoftClaysThirdMenuItem.Click, SoftClaysFourthMenuItem.Click, SoftClaysFifthMenuItem.Click
         Dim str As Double = a.Tag
         E50Box.Text = str
         Dim so As Integer = LayerListBox.SelectedIndex + 1
@@ -142,19 +142,19 @@ Partial Public Class SoilData
         Dim so As Integer = LayerListBox.SelectedIndex + 1
         If a.checked = True Then _layers(so).UseClaySVEslope = True Else _layers(so).UseClaySVEslope = False
     End Sub
-    Private Sub TXTSuStart_Validated(a As Object, b As EventArgs) Handles TXT_SuStart.Validated
+    Private Sub TXTSuStart_Validated(a As Object, b As EventArgs) Handles SuStartTextBox.Validated
         InputErrors.SetError(a, "")
         Dim value As String = a.Text
         Dim so As Integer = LayerListBox.SelectedIndex + 1
         _layers(so).SuStart = a.Value
     End Sub
-    Private Sub TXT_fclaySuSVE_Validated(a As Object, b As EventArgs) Handles TXT_fclaySuSVE.Validated
+    Private Sub TXT_fclaySuSVE_Validated(a As Object, b As EventArgs) Handles FclaySuSveTextBox.Validated
         InputErrors.SetError(a, "")
         Dim value As String = a.Text
         Dim so As Integer = LayerListBox.SelectedIndex + 1
         _layers(so).fClaySVEslope = a.Value
     End Sub
-    Private Sub TXT_fclaySuSVE_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles TXT_fclaySuSVE.Validating
+    Private Sub TXT_fclaySuSVE_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles FclaySuSveTextBox.Validating
         Try ' Check for a proper number.  
             Call UnitConversions.ValidateNumber(a)
             Dim v As Double = CDbl(a.Value)     'Note: Value always returns us: Val(txtNumber.Text).  We use value here to signal a program error if text is not a number 
@@ -178,25 +178,25 @@ Partial Public Class SoilData
         Dim so As Integer = LayerListBox.SelectedIndex + 1
         _layers(so).UseStrainSoftening = UseStrainSofteningCheckBox.Checked
     End Sub
-    Private Sub TXT_ePeak_Validated(a As Object, b As EventArgs) Handles TXT_ePeak.Validated
+    Private Sub TXT_ePeak_Validated(a As Object, b As EventArgs) Handles EpeakTextBox.Validated
         InputErrors.SetError(a, "")
         Dim value As String = a.Text
         Dim so As Integer = LayerListBox.SelectedIndex + 1
         _layers(so).ePeak = a.Value
     End Sub
-    Private Sub TXT_eResidual_Validated(a As Object, b As EventArgs) Handles TXT_eResidual.Validated
+    Private Sub TXT_eResidual_Validated(a As Object, b As EventArgs) Handles EresidualTextBox.Validated
         InputErrors.SetError(a, "")
         Dim value As String = a.Text
         Dim so As Integer = LayerListBox.SelectedIndex + 1
         _layers(so).eResidual = a.Value
     End Sub
-    Private Sub TXT_ResidualStrengthReduce_Validated(a As Object, b As EventArgs) Handles TXT_ResidualStrengthReduce.Validated
+    Private Sub TXT_ResidualStrengthReduce_Validated(a As Object, b As EventArgs) Handles ResidualStrengthTextBox.Validated
         InputErrors.SetError(a, "")
         Dim value As String = a.Text
         Dim so As Integer = LayerListBox.SelectedIndex + 1
         _layers(so).RatioResidualReduce = a.Value
     End Sub
-    Private Sub TXT_epeak_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles TXT_ePeak.Validating, TXT_eResidual.Validating, TXT_ResidualStrengthReduce.Validating
+    Private Sub TXT_epeak_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles EpeakTextBox.Validating, EresidualTextBox.Validating, ResidualStrengthTextBox.Validating
         Try ' Check for a proper number.  
             Call UnitConversions.ValidateNumber(a)
             Dim v As Double = CDbl(a.Value)     'Note: Value always returns us: Val(txtNumber.Text).  We use value here to signal a program error if text is not a number 
@@ -205,13 +205,13 @@ Partial Public Class SoilData
             InputErrors.SetError(a, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_PercentGravel_Validated(a As Object, b As EventArgs) Handles TXT_PercentGravel.Validated
+    Private Sub TXT_PercentGravel_Validated(a As Object, b As EventArgs) Handles PercentGravelTextBox.Validated
         InputErrors.SetError(a, "")
         Dim value As String = a.Text
         Dim so As Integer = LayerListBox.SelectedIndex + 1
         _layers(so).PercentGravel = a.Value
     End Sub
-    Private Sub TXT_PercentGravel_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles TXT_PercentGravel.Validating
+    Private Sub TXT_PercentGravel_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles PercentGravelTextBox.Validating
         Try ' Check for a proper number.  
             Call UnitConversions.ValidateNumber(a)
             Dim v = CDbl(a.Value)     'Note: Value always returns us: Val(txtNumber.Text).  We use value here to signal a program error if text is not a number 
@@ -233,19 +233,19 @@ Partial Public Class SoilData
         Dim so As Integer = LayerListBox.SelectedIndex + 1
         _layers(so).RockQuality = RockQualityComboBox.SelectedIndex
     End Sub
-    Private Sub TXT_Joint_Sv_Validated(a As Object, b As EventArgs) Handles TXT_Joint_Sv.Validated
+    Private Sub TXT_Joint_Sv_Validated(a As Object, b As EventArgs) Handles JointSvTextBox.Validated
         InputErrors.SetError(a, "")
         Dim value As String = a.Text
         Dim so As Integer = LayerListBox.SelectedIndex + 1
         _layers(so).RockJoint_Spacing = a.Value
     End Sub
-    Private Sub TXT_Joint_Tv_Validated(a As Object, b As EventArgs) Handles TXT_Joint_Tv.Validated
+    Private Sub TXT_Joint_Tv_Validated(a As Object, b As EventArgs) Handles JointTvTextBox.Validated
         InputErrors.SetError(a, "")
         Dim value As String = a.Text
         Dim so As Integer = LayerListBox.SelectedIndex + 1
         _layers(so).RockJoint_Thickness = a.Value
     End Sub
-    Private Sub TXT_Joint_Tv_Sv_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles TXT_Joint_Tv.Validating, TXT_Joint_Sv.Validating
+    Private Sub TXT_Joint_Tv_Sv_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles JointTvTextBox.Validating, JointSvTextBox.Validating
         Try ' Check for a proper number.  
             Call UnitConversions.ValidateNumber(a)
             If a.Value < 0.08 Then Throw New Exception("Rock Joint sp0acing and Thickness must be > 8 percent of the Diameter ")
@@ -281,7 +281,7 @@ Partial Public Class SoilData
     End Sub
 
 
-    Private Sub BTN_PASS_Click(a As Object, b As EventArgs) Handles BTN_PASS.Click
+    Private Sub BTN_PASS_Click(a As Object, b As EventArgs) Handles PassButton.Click
 
         If SoilClassComboBox.SelectedIndex <= 0 Then Exit Sub
         If MsgBox("OVERWRITE THE LIBRARY NAME AND DATA?", vbYesNo, UnitConversions.AppTitle & "    S A V E    S O I L") = MsgBoxResult.No Then Exit Sub

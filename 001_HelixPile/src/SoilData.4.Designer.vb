@@ -1,56 +1,12 @@
 Partial Class SoilData
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents _headerLabel As System.Windows.Forms.Label
     Friend WithEvents WaterDepthText As System.Windows.Forms.Label
     Friend WithEvents KoNcMenu As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents _koJackyItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents KpMenu As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents _kpEstGraphItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _kpEstRankineItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _kpEstCaquotItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _label97 As System.Windows.Forms.Label
     Friend WithEvents KaCvMenu As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents _estKaRankineItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _estKaGraphItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _label98 As System.Windows.Forms.Label
     Friend WithEvents NHammerTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents _label99 As System.Windows.Forms.Label
-    Friend WithEvents _contextMenu13 As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents _menuItem33 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _plTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents _fourthLabel As System.Windows.Forms.Label
-    Friend WithEvents _fifthLabel As System.Windows.Forms.Label
-    Friend WithEvents _label102 As System.Windows.Forms.Label
-    Friend WithEvents _contextMenu14 As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents _fromGraphsItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _fhwa2003Item As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _menuItem36 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _menuItem37 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _menuItem38 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _menuItem39 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents LoadMenu As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents _eFromNsptItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _eFromQcItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _e25NsptMpaItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents CurrencyMenu As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents _menuItem43 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _menuItem44 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _eur3XEloadItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents AtmMenu As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents _atmItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _eFromDrItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _contextMenu18 As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents _euSuWithPiocrItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _contextMenu19 As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents _frFrcvItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _frFrcvSecondItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _frFrcvThirdItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _contextMenu20 As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents _menuItem52 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _menuItem53 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _menuItem54 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _menuItem55 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _claySoftMenu As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents _claySoftV04Item As System.Windows.Forms.ToolStripMenuItem
 End Class

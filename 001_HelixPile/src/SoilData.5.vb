@@ -1,7 +1,7 @@
 Partial Public Class SoilData
     Inherits System.Windows.Forms.Form
 
-    Private Sub TXTgd_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTgd.Validating
+    Private Sub TXTgd_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles GdTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
 
@@ -45,7 +45,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub TXT_kx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTkx.Validated
+    Private Sub TXT_kx_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles KxBox.Validated
         InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
         Dim Str = CStr(sender.Text)
         Dim NL As Integer
@@ -54,7 +54,7 @@ Partial Public Class SoilData
 
     End Sub
 
-    Private Sub TXT_kx_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTkx.Validating
+    Private Sub TXT_kx_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles KxBox.Validating
         Try
             ValidatePositiveNumber(sender)
 
@@ -65,7 +65,7 @@ Partial Public Class SoilData
         End Try
 
     End Sub
-    Private Sub TXT_ky_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTky.Validated
+    Private Sub TXT_ky_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles KyBox.Validated
         InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
         Dim Str = CStr(sender.Text)
         Dim NL As Integer
@@ -74,7 +74,7 @@ Partial Public Class SoilData
 
     End Sub
 
-    Private Sub TXT_ky_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTky.Validating
+    Private Sub TXT_ky_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles KyBox.Validating
         Try
             ValidatePositiveNumber(sender)
             'Kieu gia tri duong
@@ -100,7 +100,7 @@ Partial Public Class SoilData
             Me.InputErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_rEur_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTrEur.Validated
+    Private Sub TXT_rEur_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles EurTextBox.Validated
         InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
         Dim Str = CStr(sender.Text)
         Dim NL As Integer
@@ -108,7 +108,7 @@ Partial Public Class SoilData
         _layers(NL).EurRatio = sender.text
     End Sub
 
-    Private Sub TXT_Eur_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTEu.Validating, TXTrEur.Validating
+    Private Sub TXT_Eur_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTEu.Validating, EurTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
             'Kieu gia tri duong
@@ -136,7 +136,7 @@ Partial Public Class SoilData
             Me.InputErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_RF_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTRF.Validated
+    Private Sub TXT_RF_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles RfTextBox.Validated
         InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
         Dim Str = CStr(sender.Text)
         Dim NL As Integer
@@ -144,7 +144,7 @@ Partial Public Class SoilData
         _layers(NL).rF = sender.text
     End Sub
 
-    Private Sub TXT_RF_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTRF.Validating
+    Private Sub TXT_RF_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles RfTextBox.Validating
         'Kieu gia tri duong
         Try
             ValidatePositiveNumber(sender)
@@ -168,7 +168,7 @@ Partial Public Class SoilData
         End If
 
     End Sub
-    Private Sub TXT_Eoed_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTEoed.Validated
+    Private Sub TXT_Eoed_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles EoedTextBox.Validated
         InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
         Dim Str = CStr(sender.Text)
         Dim NL As Integer
@@ -176,7 +176,7 @@ Partial Public Class SoilData
         _layers(NL).Eoed = sender.text
 
     End Sub
-    Private Sub TXT_Eoed_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTEoed.Validating
+    Private Sub TXT_Eoed_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles EoedTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
             'Kieu gia tri duong
@@ -185,7 +185,7 @@ Partial Public Class SoilData
             Me.InputErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_v_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTv.Validated
+    Private Sub TXT_v_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles InputBox05.Validated
         InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
         Dim Str = CStr(sender.Text)
         Dim NL As Integer
@@ -194,7 +194,7 @@ Partial Public Class SoilData
 
     End Sub
 
-    Private Sub TXT_v_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTv.Validating
+    Private Sub TXT_v_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles InputBox05.Validating
         Try
             ValidatePositiveNumber(sender)
             Dim tempv = CDbl(sender.text)
@@ -230,35 +230,35 @@ Partial Public Class SoilData
             Me.InputErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_REC_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTREC.Validated
+    Private Sub TXT_REC_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles RecTextBox.Validated
         InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
         Dim Str = CStr(sender.Text)
         Dim NL As Integer
         NL = LayerListBox.SelectedIndex + 1 - 1
         GetTextBox(sender, 8, False, _layers(NL).REC, False)
     End Sub
-    Private Sub TXT_RockQT_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTRockQT.Validated
+    Private Sub TXT_RockQT_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles RockQtTextBox.Validated
         InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
         Dim Str = CStr(sender.Text)
         Dim NL As Integer
         NL = LayerListBox.SelectedIndex + 1 - 1
         GetTextBox(sender, 8, False, _layers(NL).RockQt, False)
     End Sub
-    Private Sub TXT_MC_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTMC.Validated
+    Private Sub TXT_MC_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles McTextBox.Validated
         InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
         Dim Str = CStr(sender.Text)
         Dim NL As Integer
         NL = LayerListBox.SelectedIndex + 1 - 1
         GetTextBox(sender, 8, False, _layers(NL).MC, False)
     End Sub
-    Private Sub TXT_vur_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXTvur.Validated
+    Private Sub TXT_vur_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles VurBox.Validated
         InputErrors.SetError(CType(sender, Windows.Forms.Control), "")
         Dim Str = CStr(sender.Text)
         Dim NL As Integer
         NL = LayerListBox.SelectedIndex + 1
         _layers(NL).PoissonRatioUnload = sender.text
     End Sub
-    Private Sub TXT_vur_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXTvur.Validating
+    Private Sub TXT_vur_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles VurBox.Validating
         Try
             ValidatePositiveNumber(sender)
         Catch ex As Exception

@@ -124,13 +124,13 @@ Partial Public Class SoilData
 		End Try
 	End Sub
 
-	Private Sub TXT_e50_Validated(a As Object, b As System.EventArgs) Handles E50TextBox.Validated
+	Private Sub TXT_e50_Validated(a As Object, b As System.EventArgs) Handles E50Box.Validated
 		InputErrors.SetError(a, "")
 		Dim pr As String = a.Text
 		Dim Me_K = LayerListBox.SelectedIndex + 1
 		Me._layers(Me_K).e50 = a.Value
 	End Sub
-	Private Sub TXT_e50_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles RockQuTextBox.Validating, E50TextBox.Validating
+	Private Sub TXT_e50_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles RockQuTextBox.Validating, E50Box.Validating
 		Try
 			ValidatePositiveNumber(a)
 		Catch ex As Exception

@@ -4,7 +4,7 @@ Partial Public Class SoilData
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub TXT_PLLIMT_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Pllimit.Validating
+    Private Sub TXT_PLLIMT_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles PlLimitTextBox.Validating
         Try
             Dim j As Integer = LayerListBox.SelectedIndex + 1
             UnitConversions.GetTextBox(sender, 0.0#, True, _layers(j).PLlimit, False)
@@ -13,10 +13,10 @@ Partial Public Class SoilData
             Me.InputErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_LLIMIT_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_LLlimit.Validated
+    Private Sub TXT_LLIMIT_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles LowerLimitBox.Validated
         InputErrors.SetError(sender, "")
     End Sub
-    Private Sub TXT_LLIMT_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_LLlimit.Validating
+    Private Sub TXT_LLIMT_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles LowerLimitBox.Validating
         Try
             Dim j As Integer = LayerListBox.SelectedIndex + 1
             UnitConversions.GetTextBox(sender, 0.0#, True, _layers(j).LLlimit, False)
@@ -25,10 +25,10 @@ Partial Public Class SoilData
             Me.InputErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_PercentFines_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_PercentFines.Validated
+    Private Sub TXT_PercentFines_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PercentFinesTextBox.Validated
         InputErrors.SetError(sender, "")
     End Sub
-    Private Sub TXT_PercentFines_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_PercentFines.Validating
+    Private Sub TXT_PercentFines_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles PercentFinesTextBox.Validating
         Try
             Dim j As Integer = LayerListBox.SelectedIndex + 1
             UnitConversions.GetTextBox(sender, 0.0#, True, _layers(j).PercentFines, False)
@@ -37,10 +37,10 @@ Partial Public Class SoilData
             Me.InputErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_WellGradedPercent_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_WellGradedPercent.Validated
+    Private Sub TXT_WellGradedPercent_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles WellGradedPercentTextBox.Validated
         InputErrors.SetError(sender, "")
     End Sub
-    Private Sub TXT_WellGradedPercent_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_WellGradedPercent.Validating
+    Private Sub TXT_WellGradedPercent_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles WellGradedPercentTextBox.Validating
         Try
             Dim j As Integer = LayerListBox.SelectedIndex + 1
             UnitConversions.GetTextBox(sender, 0.0#, True, _layers(j).WellGradedPercent, False)
@@ -49,10 +49,10 @@ Partial Public Class SoilData
             Me.InputErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_RatioEside_Rock_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_RatioEside_Rock.Validated
+    Private Sub TXT_RatioEside_Rock_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles RatioEsideRockTextBox.Validated
         InputErrors.SetError(sender, "")
     End Sub
-    Private Sub TXT_RatioEside_Rock_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_RatioEside_Rock.Validating
+    Private Sub TXT_RatioEside_Rock_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles RatioEsideRockTextBox.Validating
         Try
             Dim j As Integer = LayerListBox.SelectedIndex + 1
             UnitConversions.GetTextBox(sender, 0.0#, True, _layers(j).RatioErock_Side, False)
@@ -78,7 +78,7 @@ Partial Public Class SoilData
         End If
         CountryLookup.Project3D.Soil(0).Color = CountryLookup.Project3D.Soil(1).Color
     End Sub
-    Private Sub BTNNewSoil_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNNewSoil.Click
+    Private Sub BTNNewSoil_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles NewSoilButton.Click
         Dim i As Integer = _layers.Count - 1
         _layerCount2 = i + 1
         Dim j As Integer = _layerCount2
@@ -173,7 +173,7 @@ Partial Public Class SoilData
         LayerListBox.Items.Add(_layers(j).Name)
         LayerListBox.SelectedIndex = j - 1
     End Sub
-    Private Sub BTN_Clone_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTN_Clone.Click
+    Private Sub BTN_Clone_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CloneButton.Click
         Dim j As Integer = LayerListBox.SelectedIndex + 1
         _layerCount2 = j + 1
         Dim i As Integer
@@ -191,7 +191,7 @@ Partial Public Class SoilData
         LayerListBox.Items.Add(_layers(j).Name)
         LayerListBox.SelectedIndex = j - 1
     End Sub
-    Private Sub BTNdeleteSoil_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BTNdeleteSoil.Click
+    Private Sub BTNdeleteSoil_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteSoilButton.Click
         Dim i = LayerListBox.SelectedIndex
         Dim j = MsgBox(My.Resources.lm005, MsgBoxStyle.YesNo, My.Resources.lm006)
         _layerCount2 = _layers.Count - 1

@@ -123,11 +123,11 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub TXT_qC_Validated(sender As Object, e As EventArgs) Handles QcTextBox.Validated
+    Private Sub TXT_qC_Validated(sender As Object, e As EventArgs) Handles QcBox.Validated
         InputErrors.SetError(CType(sender, Control), "")
     End Sub
 
-    Private Sub TXT_qC_Validating(sender As Object, e As CancelEventArgs) Handles QcTextBox.Validating
+    Private Sub TXT_qC_Validating(sender As Object, e As CancelEventArgs) Handles QcBox.Validating
         Try
             Dim index As Integer = LayerListBox.SelectedIndex + BinaryResources.GetInt(0)
             UnitConversions.GetTextBox(sender, BinaryResources.GetDouble(8), BinaryResources.GetInt(0) <> 0, _layers(index).qC, BinaryResources.GetInt(1) <> 0)
@@ -137,11 +137,11 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub TXT_qS_Validated(sender As Object, e As EventArgs) Handles QsTextBox.Validated
+    Private Sub TXT_qS_Validated(sender As Object, e As EventArgs) Handles QsBox.Validated
         InputErrors.SetError(CType(sender, Control), "")
     End Sub
 
-    Private Sub TXT_qS_Validating(sender As Object, e As CancelEventArgs) Handles QsTextBox.Validating
+    Private Sub TXT_qS_Validating(sender As Object, e As CancelEventArgs) Handles QsBox.Validating
         Try
             Dim index As Integer = LayerListBox.SelectedIndex + BinaryResources.GetInt(0)
             UnitConversions.GetTextBox(sender, BinaryResources.GetDouble(8), BinaryResources.GetInt(0) <> 0, _layers(index).qS, BinaryResources.GetInt(1) <> 0)
@@ -151,11 +151,11 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub TXT_qNK_Validated(sender As Object, e As EventArgs) Handles QnkTextBox.Validated
+    Private Sub TXT_qNK_Validated(sender As Object, e As EventArgs) Handles QnkBox.Validated
         InputErrors.SetError(CType(sender, Control), "")
     End Sub
 
-    Private Sub TXT_qNK_Validating(sender As Object, e As CancelEventArgs) Handles QnkTextBox.Validating
+    Private Sub TXT_qNK_Validating(sender As Object, e As CancelEventArgs) Handles QnkBox.Validating
         Try
             Dim index As Integer = LayerListBox.SelectedIndex + BinaryResources.GetInt(0)
             UnitConversions.GetTextBox(sender, BinaryResources.GetDouble(8), BinaryResources.GetInt(0) <> 0, _layers(index).qNK, BinaryResources.GetInt(1) <> 0)
@@ -349,11 +349,11 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub TXT_eVoid_Validated(sender As Object, e As EventArgs) Handles EVoidTextBox.Validated
+    Private Sub TXT_eVoid_Validated(sender As Object, e As EventArgs) Handles VoidTextBox.Validated
         InputErrors.SetError(CType(sender, Control), "")
     End Sub
 
-    Private Sub TXT_eVoid_Validating(sender As Object, e As CancelEventArgs) Handles EVoidTextBox.Validating
+    Private Sub TXT_eVoid_Validating(sender As Object, e As CancelEventArgs) Handles VoidTextBox.Validating
         Try
             Dim index As Integer = LayerListBox.SelectedIndex + BinaryResources.GetInt(0)
             UnitConversions.GetTextBox(sender, BinaryResources.GetDouble(8), BinaryResources.GetInt(0) <> 0, _layers(index).eVoid, BinaryResources.GetInt(1) <> 0)

@@ -9,7 +9,7 @@ Partial Public Class SoilData
         Catch ex As System.Exception
         End Try
     End Sub
-    Private Sub EST_KoJacky_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mqd.Click
+    Private Sub EST_KoJacky_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles KoJackyMenuItem.Click
         Try
             Dim index = Me.LayerListBox.SelectedIndex + 0
             Dim angulo As Double
@@ -43,7 +43,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub MN_Kp_Est_Graph_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mqf.Click
+    Private Sub MN_Kp_Est_Graph_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles KpEstGraphMenuItem.Click
         Dim Kq As Double
         Dim index As Integer
         If Me._layerCount = 0 Then
@@ -96,7 +96,7 @@ Partial Public Class SoilData
         End Try
         Exit Sub
     End Sub
-    Private Sub MN_Kp_Est_Rankine_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mqg.Click
+    Private Sub MN_Kp_Est_Rankine_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles KpEstRankineMenuItem.Click
         Dim kp, Kq As Double
         Dim index As Integer
         Select Case Me._layerCount
@@ -146,7 +146,7 @@ Partial Public Class SoilData
         Catch ex As Exception
         End Try
     End Sub
-    Private Sub MN_Kp_Est_Caquot_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mqh.Click
+    Private Sub MN_Kp_Est_Caquot_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles KpEstCaquotMenuItem.Click
         Dim kp, Kq As Double
         Dim index As Integer
         Select Case Me._layerCount
@@ -197,7 +197,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub MN_EstKa_Rankine_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mqk.Click
+    Private Sub MN_EstKa_Rankine_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles KaEstRankineMenuItem.Click
         Dim kp, Kq As Double
         Dim index As Integer
         Select Case Me._layerCount
@@ -246,7 +246,7 @@ Partial Public Class SoilData
         Catch ex As System.Exception
         End Try
     End Sub
-    Private Sub MN_EstKa_Graph_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mql.Click
+    Private Sub MN_EstKa_Graph_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles KaEstGraphMenuItem.Click
         Dim ka As Double
         Dim kp As Double
         Dim index As Integer

@@ -11,11 +11,11 @@ Partial Public Class FRM_ModSupport
         RightClickMenu.Show(Me, menuLocX, menuLocY)
     End Sub
 
-    Private Sub Right0DegToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles Strut_Right0DegreesToolStripMenuItem.Click, Tieback_Right0DegreesToolStripMenuItem.Click
+    Private Sub Right0DegToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PrimaryMenuItem.Click, Right0DegAltMenuItem.Click
         AngleTextBox.Text = sender.Tag
     End Sub
 
-    Private Sub BTN_ShowCalcs_Click(sender As Object, e As EventArgs) Handles BTN_ShowCalcs.Click
+    Private Sub BTN_ShowCalcs_Click(sender As Object, e As EventArgs) Handles ShowCalcsButton.Click
 
 
         If Project3D.DesignSections(SelectedLoadCase).IsCalculated = True Then
