@@ -7,7 +7,7 @@ Partial Public Class FRM_HelicalPileSupport
 
     'Required by the Windows Form Designer
 
-    Private Sub TXT_ShaftGroutOffset_Validating(sender As Object, e As CancelEventArgs)
+    Private Sub TXT_ShaftGroutOffset_Validating(sender As Object, e As CancelEventArgs) Handles ShaftGroutOffsetTextBox.Validating
         Try
             ValidatePositiveNumber(sender)
             Dim xxh As Double = sender.Text()

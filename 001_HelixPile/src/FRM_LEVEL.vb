@@ -104,11 +104,11 @@ Public Class FRM_LEVEL
     End Sub
 
 
-    Private Sub TXT_EL_Validated(ByVal a As Object, ByVal b As System.EventArgs)
+    Private Sub TXT_EL_Validated(ByVal a As Object, ByVal b As System.EventArgs) Handles ValueBox.Validated
         ValidationProvider.SetError(a, "")                                    ' Quando viene validato resetta tutto
     End Sub
 
-    Private Sub TXT_EL_Validating(ByVal a As Object, ByVal b As System.ComponentModel.CancelEventArgs)
+    Private Sub TXT_EL_Validating(ByVal a As Object, ByVal b As System.ComponentModel.CancelEventArgs) Handles ValueBox.Validating
         Try
             ValidateNumber(a)
         Catch ex As Exception

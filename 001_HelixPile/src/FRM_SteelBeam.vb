@@ -246,14 +246,14 @@ Partial Public Class FRM_SteelBeam
 
 
 #Region "Static Class---------"
-    Private Sub RB_IsBeam_Clicked(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RB_IsBeam_Clicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles BeamRadioButton.Click
         BeamRadioButton.Checked = True
         If BeamRadioButton.Checked = True Then
             EnableBeam(True, False, False, False)
             SectionStatusLabel.Text = "t_f_w"
         End If
     End Sub
-    Private Sub RB_IsPipe_Clicked(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RB_IsPipe_Clicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles PipeRadioButton.Click
         PipeRadioButton.Checked = True
         If PipeRadioButton.Checked = True Then
             EnableBeam(False, True, False, False)

@@ -39,6 +39,11 @@ Partial Public Class FormMainNew
 
     End Sub
 
+    ' A new size repaints the whole drawing, so Paint draws it again at the new width and height.
+    Private Sub Form_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
+        Me.Invalidate()
+    End Sub
+
     Private Sub Form_validated(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Validated
 
     End Sub

@@ -94,7 +94,7 @@ Partial Public Class FormMainNew
     '***************************************
     'Menu Item Squares
     '***********************************
-    Private Sub ActivateSupport_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateSupport.Click
+    Private Sub ActivateSupport_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateSupportItem.Click
         '---------------------------------------------cSupport, activate for this stage
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
@@ -108,7 +108,7 @@ Partial Public Class FormMainNew
     '***********************************
     ' Menu Item Squares
     '***********************************
-    Private Sub DeactivateSupport_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateSupport.Click
+    Private Sub DeactivateSupport_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateSupportItem.Click
         '---------------------------------------------cSupport, deactivate for this stage
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
@@ -119,7 +119,7 @@ Partial Public Class FormMainNew
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
-    Private Sub ActivateFromStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateFromStage.Click
+    Private Sub ActivateFromStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateFromStageItem.Click
         '---------------------------------------------cSupport, activate for all stages >= this stage
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
@@ -130,7 +130,7 @@ Partial Public Class FormMainNew
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
-    Private Sub DeactivateFromStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateFromStage.Click
+    Private Sub DeactivateFromStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateFromStageItem.Click
         '---------------------------------------------cSupport, deactivate for all stages >= this stage
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages, Project3D.DesignSections(oMySection).Nstages)
@@ -142,7 +142,7 @@ Partial Public Class FormMainNew
         DrawRoutines123()
     End Sub
     '***************************************
-    Private Sub ActivateBeforeStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateBeforeStage.Click
+    Private Sub ActivateBeforeStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateBeforeStageItem.Click
         '---------------------------------------------cSupport, activate for all stages <= this stage
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(True, False, 0, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
@@ -153,7 +153,7 @@ Partial Public Class FormMainNew
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
-    Private Sub DeactivateBeforeStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateBeforeStage.Click
+    Private Sub DeactivateBeforeStage_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateBeforeStageItem.Click
         '---------------------------------------------cSupport, deactivate for all stages <= this stage
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Project3D.DesignSections(oMySection).Borings(SelectedSupportIndex).Pile.ActivateSupportForStages(False, False, 0, Project3D.DesignSections(nSectionCur).MDSstage, Project3D.DesignSections(oMySection).Nstages)
@@ -164,7 +164,7 @@ Partial Public Class FormMainNew
         DrawRoutines123()
     End Sub
     '***************************************
-    Private Sub ActivateAllStages_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateAllStages.Click
+    Private Sub ActivateAllStages_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles ActivateAllStagesItem.Click
         '---------------------------------------------cSupport, Activate All Stages
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
@@ -177,7 +177,7 @@ Partial Public Class FormMainNew
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
-    Private Sub DeactivateAllStages_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateAllStages.Click
+    Private Sub DeactivateAllStages_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DeactivateAllStagesItem.Click
         '--------------------------------------------cSupport, Deactivate All Stages
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
@@ -191,7 +191,7 @@ Partial Public Class FormMainNew
         DrawRoutines123()
     End Sub
     '***********************************
-    Sub EditSupport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles EditSupport.Click
+    Sub EditSupport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles EditSupportItem.Click
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Dim showStagedFooting As Boolean
         Try
@@ -207,7 +207,7 @@ Partial Public Class FormMainNew
     '***********************************
     'Menu Item Squares
     '***********************************
-    Private Sub EditBoring_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles EditBoring.Click
+    Private Sub EditBoring_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles EditBoringItem.Click
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Dim myform As New LayerData(Project3D.DesignSections(oMySection).BoringIndex, oMySection, True, True)
         Try
@@ -226,7 +226,7 @@ Partial Public Class FormMainNew
     '***************************************
     'Menu Item Squares
     '***************************************
-    Private Sub SUR_Activate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_Activate.Click
+    Private Sub SUR_Activate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFirstSource.Click
         '---------------------------------------------activate a surcharge
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Try
@@ -239,7 +239,7 @@ Partial Public Class FormMainNew
         DrawRoutines123()
     End Sub
     '***************************************
-    Private Sub SUR_Deactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_Deactivate.Click
+    Private Sub SUR_Deactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineSecondSource.Click
         '---------------------------------------------deactivate a surcharge
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Try
@@ -254,7 +254,7 @@ Partial Public Class FormMainNew
     '*******************************
     'Menu Item Squares
     '*******************************
-    Private Sub SUR_Edit_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_Edit.Click
+    Private Sub SUR_Edit_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SurEditItem.Click
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Dim frm As New FRM_EditSurfaceLoad(SelectedSurchargeIndex, Project3D.DesignSections(nSectionCur).MDSstage, oMySection)
         b_EsistonoMenu = True
@@ -264,7 +264,7 @@ Partial Public Class FormMainNew
     End Sub
     '********************************
     'Menu Item Squares
-    Private Sub SUR_FromActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_FromActivate.Click
+    Private Sub SUR_FromActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFirstTarget.Click
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             Try
@@ -277,7 +277,7 @@ Partial Public Class FormMainNew
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
-    Private Sub SUR_FromDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_FromDeactivate.Click
+    Private Sub SUR_FromDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineSecondTarget.Click
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
             Try
@@ -293,7 +293,7 @@ Partial Public Class FormMainNew
     '*******************************
     'Menu Item Squares
     '*******************************
-    Private Sub SUR_BeforeActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_BeforeActivate.Click
+    Private Sub SUR_BeforeActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineThirdTarget.Click
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Try
             ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), True, 0, Project3D.DesignSections(nSectionCur).MDSstage)
@@ -304,7 +304,7 @@ Partial Public Class FormMainNew
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
-    Private Sub SUR_BeforeDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_BeforeDeactivate.Click
+    Private Sub SUR_BeforeDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFourthTarget.Click
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Try
             ActivateSurcharge(Project3D.DesignSections(oMySection).Surcharges(SelectedSurchargeIndex), False, 0, Project3D.DesignSections(nSectionCur).MDSstage)
@@ -318,7 +318,7 @@ Partial Public Class FormMainNew
     '*******************************
     'Menu Item Squares
     '*******************************
-    Private Sub SUR_AllActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_AllActivate.Click
+    Private Sub SUR_AllActivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineFifthTarget.Click
         '--------------------------------------------surcharge, Activate All Stages
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
@@ -332,7 +332,7 @@ Partial Public Class FormMainNew
             DrawRoutines123()
         End If
     End Sub
-    Private Sub SUR_AllDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles SUR_AllDeactivate.Click
+    Private Sub SUR_AllDeactivate_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineSixthTarget.Click
         '---------------------------------------------surcharge, Deactivate All Stages
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         If Project3D.DesignSections(nSectionCur).MDSstage >= 0 Then
@@ -348,7 +348,7 @@ Partial Public Class FormMainNew
     End Sub
 #End Region
 #Region "Line Load Click Men Item"
-    Private Sub LineL_Act_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineL_Act.Click
+    Private Sub LineL_Act_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineActItem.Click
         '---------------------------------------------activate a line load
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Try
@@ -361,7 +361,7 @@ Partial Public Class FormMainNew
         Me.ParentForm.Invalidate()
         DrawRoutines123()
     End Sub
-    Private Sub LineL_Deact_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineL_Deact.Click
+    Private Sub LineL_Deact_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineDeactItem.Click
         '---------------------------------------------deactivate a line load
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Try
@@ -377,7 +377,7 @@ Partial Public Class FormMainNew
     '*******************************
     'Menu Item Squares
     '*******************************
-    Private Sub LineL_Edit_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineL_Edit.Click
+    Private Sub LineL_Edit_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles LineEditItem.Click
         Dim oMySection As Integer = GetMyDSparent(Project3D.DesignSections, nSectionCur)
         Dim frm As New FRM_EditLineLoad(Geometry, Project3D.DesignSections(nSectionCur).MDSstage, oMySection)
         b_EsistonoMenu = True

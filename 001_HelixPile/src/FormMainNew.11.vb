@@ -4,7 +4,7 @@ Partial Public Class FormMainNew
     Private _activeSlot As Integer
     Private _originY As Integer
 
-    Private Sub DeleteStageToolStripMenuItem_Click(sender As System.Object, e As Global.System.EventArgs) Handles DeleteStageToolStripMenuItem.Click
+    Private Sub DeleteStageToolStripMenuItem_Click(sender As System.Object, e As Global.System.EventArgs) Handles DeleteStageMenuItem.Click
         _needsRepaint = True
         _stageChanged = False
 
@@ -54,7 +54,7 @@ Partial Public Class FormMainNew
         Me.Refresh()
     End Sub
 
-    Private Sub InsertStageToolStripMenuItem_Click(sender As System.Object, e As Global.System.EventArgs) Handles InsertStageToolStripMenuItem.Click
+    Private Sub InsertStageToolStripMenuItem_Click(sender As System.Object, e As Global.System.EventArgs) Handles InsertStageMenuItem.Click
         UnitConversions.IsCalculated = False
         _needsRepaint = True
         _stageChanged = False
@@ -80,7 +80,7 @@ Partial Public Class FormMainNew
         Me.Refresh()
     End Sub
 
-    Private Sub EditNameToolStripMenuItem_Click(sender As System.Object, e As Global.System.EventArgs) Handles EditNameToolStripMenuItem.Click
+    Private Sub EditNameToolStripMenuItem_Click(sender As System.Object, e As Global.System.EventArgs) Handles EditNameMenuItem.Click
         Try
             Dim nStage As Integer = SectionTabs.SelectedIndex
             ValueMaskedTextBox.Left = CommandInput.Left
@@ -139,7 +139,7 @@ Partial Public Class FormMainNew
 
         Return c
     End Function
-    Public Function Gen_Act_Click(sender As Object, e As EventArgs) As Integer Handles Gen_Act.Click
+    Public Function Gen_Act_Click(sender As Object, e As EventArgs) As Integer Handles GenActClickMenuItem.Click
         Dim mtag As Integer
         Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
@@ -160,7 +160,7 @@ Partial Public Class FormMainNew
 
         Return mtag
     End Function
-    Public Function Gen_Deact_Click(sender As Object, e As EventArgs) As Integer Handles Gen_Deact.Click
+    Public Function Gen_Deact_Click(sender As Object, e As EventArgs) As Integer Handles GenDeactMenuItem.Click
         Dim mtag As Integer
         Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
@@ -181,7 +181,7 @@ Partial Public Class FormMainNew
         Return mtag
     End Function
 
-    Public Function Gen_Edit1_Click(sender As Object, e As EventArgs) As Integer Handles Gen_Edit.Click
+    Public Function Gen_Edit1_Click(sender As Object, e As EventArgs) As Integer Handles GenEdit1MenuItem.Click
 
         Dim mtag As Integer
         Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
@@ -204,7 +204,7 @@ Partial Public Class FormMainNew
 
         Return mtag
     End Function
-    Public Function Gen_FromAct_Click(sender As Object, e As EventArgs) As Integer Handles Gen_FromAct.Click
+    Public Function Gen_FromAct_Click(sender As Object, e As EventArgs) As Integer Handles ContextFirstLabel.Click
         Dim mtag As Integer
         Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
@@ -225,7 +225,7 @@ Partial Public Class FormMainNew
 
         Return mtag
     End Function
-    Public Function Gen_FromDeact_Click(sender As Object, e As EventArgs) As Integer Handles Gen_FromDeact.Click
+    Public Function Gen_FromDeact_Click(sender As Object, e As EventArgs) As Integer Handles ContextSecondLabel.Click
         Dim mtag As Integer
         Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
@@ -247,7 +247,7 @@ Partial Public Class FormMainNew
         Return mtag
     End Function
 
-    Public Function Gen_BeforeAct_Click(sender As Object, e As EventArgs) As Integer Handles Gen_BeforeAct.Click
+    Public Function Gen_BeforeAct_Click(sender As Object, e As EventArgs) As Integer Handles GenBeforeActMenuItem.Click
         Dim mtag As Integer
         Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
@@ -266,7 +266,7 @@ Partial Public Class FormMainNew
 
         Return mtag
     End Function
-    Public Function Gen_BeforeDeact_Click(sender As Object, e As EventArgs) As Integer Handles Gen_BeforeDeact.Click
+    Public Function Gen_BeforeDeact_Click(sender As Object, e As EventArgs) As Integer Handles GenBeforeDeactMenuItem.Click
         Dim mtag As Integer
         Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
@@ -285,7 +285,7 @@ Partial Public Class FormMainNew
 
         Return mtag
     End Function
-    Public Function Gen_AllAct_Click(sender As Object, e As EventArgs) As Integer Handles Gen_AllAct.Click
+    Public Function Gen_AllAct_Click(sender As Object, e As EventArgs) As Integer Handles GenAllActMenuItem.Click
         Dim mtag As Integer
         Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try
@@ -304,7 +304,7 @@ Partial Public Class FormMainNew
 
         Return mtag
     End Function
-    Public Function Gen_AllDeact_Click(sender As Object, e As EventArgs) As Integer Handles Gen_AllDeact.Click
+    Public Function Gen_AllDeact_Click(sender As Object, e As EventArgs) As Integer Handles GenAllDeactMenuItem.Click
         Dim mtag As Integer
         Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
         Try

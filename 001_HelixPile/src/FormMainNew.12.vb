@@ -291,7 +291,7 @@ Partial Public Class FormMainNew
 #End Region
 
 
-    Public Function CNTM_LayerLines_ActLostFocus(sender As Object, e As EventArgs) As Integer Handles LayerFirstMenuItem.Click, LayerBringFrontMenuItem.Click, LayerThirdMenuItem.Click
+    Public Function CNTM_LayerLines_ActLostFocus(sender As Object, e As EventArgs) As Integer Handles LayerMenuItemOne.Click, LayerBringFrontMenuItem.Click, LayerMenuItemThree.Click
         CNTM_LayerLines_ActLostFocus = CInt(CStr(sender.Name))
     End Function
 

@@ -26,7 +26,7 @@ Partial Class FormMainNew
     Public RedrawPending As Boolean = NumericConstants.GetInt(1) <> 0
     Private _lineLoadBuffer As LineLoads.LineLoad = New LineLoads.LineLoad()
     Private _support As CylinderDrawings.PileRenderer = New CylinderDrawings.PileRenderer()
-    Public Structures As SurchargeCalculations.Surcharge = New SurchargeCalculations.Surcharge()
+    Friend Structures As SurchargeCalculations.Surcharge = New SurchargeCalculations.Surcharge()
     Private _isDirty As Boolean = NumericConstants.GetInt(1) <> 0
 
     Friend WithEvents PrimaryStatusPanel As System.Windows.Forms.StatusBarPanel

@@ -29,7 +29,7 @@ Partial Public Class FormMainNew
 #Disable Warning BC40008 ' Type or member is obsolete
 #Enable Warning BC40008 ' Type or member is obsolete
 
-    Public Sub Key_Press(sender As Object, ex As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress, CommandInput.KeyPress, ifg.KeyPress
+    Public Sub Key_Press(sender As Object, ex As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress, CommandInput.KeyPress, KeyInputBox.KeyPress
         Dim at, my, mr As Double
         Dim pm As Integer
         Dim n As Integer

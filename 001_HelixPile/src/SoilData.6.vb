@@ -34,13 +34,13 @@ Partial Public Class SoilData
 
 	End Sub
 
-	Private Sub TXT_Cc_Validated(a As Object, b As System.EventArgs)
+	Private Sub TXT_Cc_Validated(a As Object, b As System.EventArgs) Handles CcTextBox.Validated
 		InputErrors.SetError(a, "")
 		Dim pr As String = a.Text
 		Dim Me_K = LayerListBox.SelectedIndex + 1
 		Me._layers(Me_K).Cc = a.Value
 	End Sub
-	Private Sub TXT_Cc_Validating(a As Object, b As System.ComponentModel.CancelEventArgs)
+	Private Sub TXT_Cc_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles CcTextBox.Validating
 		Try
 			ValidatePositiveNumber(a)
 		Catch ex As Exception
@@ -49,13 +49,13 @@ Partial Public Class SoilData
 		End Try
 	End Sub
 
-	Private Sub TXT_Cr_Validated(a As Object, b As System.EventArgs)
+	Private Sub TXT_Cr_Validated(a As Object, b As System.EventArgs) Handles CrTextBox.Validated
 		InputErrors.SetError(a, "")
 		Dim pr As String = a.Text
 		Dim Me_K = LayerListBox.SelectedIndex + 1
 		Me._layers(Me_K).Cr = a.Value
 	End Sub
-	Private Sub TXT_Cr_Validating(a As Object, b As System.ComponentModel.CancelEventArgs)
+	Private Sub TXT_Cr_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles CrTextBox.Validating
 		Try
 			ValidatePositiveNumber(a)
 		Catch ex As Exception
@@ -64,13 +64,13 @@ Partial Public Class SoilData
 		End Try
 	End Sub
 
-	Private Sub TXT_Cv_Validated(a As Object, b As System.EventArgs)
+	Private Sub TXT_Cv_Validated(a As Object, b As System.EventArgs) Handles CvTextBox.Validated
 		InputErrors.SetError(a, "")
 		Dim pr As String = a.Text
 		Dim Me_K = LayerListBox.SelectedIndex + 1
 		Me._layers(Me_K).Cv = a.Value
 	End Sub
-	Private Sub TXT_Cv_Validating(a As Object, b As System.ComponentModel.CancelEventArgs)
+	Private Sub TXT_Cv_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles CvTextBox.Validating
 		Try
 			ValidatePositiveNumber(a)
 		Catch ex As Exception
@@ -79,13 +79,13 @@ Partial Public Class SoilData
 		End Try
 	End Sub
 
-	Private Sub TXT_Ch_Validated(a As Object, b As System.EventArgs)
+	Private Sub TXT_Ch_Validated(a As Object, b As System.EventArgs) Handles ChTextBox.Validated
 		InputErrors.SetError(a, "")
 		Dim pr As String = a.Text
 		Dim Me_K = LayerListBox.SelectedIndex + 1
 		Me._layers(Me_K).Ch = a.Value
 	End Sub
-	Private Sub TXT_Ch_Validating(a As Object, b As System.ComponentModel.CancelEventArgs)
+	Private Sub TXT_Ch_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles ChTextBox.Validating
 		Try
 			ValidatePositiveNumber(a)
 		Catch ex As Exception
