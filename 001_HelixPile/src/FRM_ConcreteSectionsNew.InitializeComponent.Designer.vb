@@ -255,6 +255,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.TXT_PC_Nbars = New System.Windows.Forms.TextBox()
         Me.ContentPanel.SuspendLayout()
         Me.HeaderPanel.SuspendLayout()
+        Me.DetailsGroupBox.SuspendLayout()
         Me.FooterPanel.SuspendLayout()
         Me.ButtonPanel2.SuspendLayout()
         Me.BeffPanel.SuspendLayout()
@@ -278,9 +279,11 @@ Partial Class FRM_ConcreteSectionsNew
         Me.FirstInputPanel.SuspendLayout()
         Me.MainTabs.SuspendLayout()
         Me.MainTab.SuspendLayout()
+        Me.ShapeGroupBox.SuspendLayout()
         Me.ShapePanel.SuspendLayout()
         Me.SecondaryTabs.SuspendLayout()
         Me.SecondaryTab.SuspendLayout()
+        Me.LeftGroupBox.SuspendLayout()
         Me.RightGroupBox.SuspendLayout()
         Me.StirrupPanel.SuspendLayout()
         Me.RightPanel.SuspendLayout()
@@ -289,6 +292,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.GfrpContentPanel.SuspendLayout()
         Me.SectionGroupBox2.SuspendLayout()
         Me.MaterialGroupBox.SuspendLayout()
+        Me.PrestressGroupBox.SuspendLayout()
         Me.PrestressPanel.SuspendLayout()
         Me.PrestressInputPanel.SuspendLayout()
         Me.PrestressDataGroupBox.SuspendLayout()
@@ -366,14 +370,15 @@ Partial Class FRM_ConcreteSectionsNew
         '
         'DetailsGroupBox
         '
+        Me.DetailsGroupBox.Controls.Add(Me.DetailsPanel)
         Me.DetailsGroupBox.Location = New System.Drawing.Point(8, 176)
         Me.DetailsGroupBox.Name = "DetailsGroupBox"
-        Me.DetailsGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.DetailsGroupBox.Size = New System.Drawing.Size(136, 88)
         Me.DetailsGroupBox.Text = "Details"
         '
         'DetailsPanel
         '
-        Me.DetailsPanel.Location = New System.Drawing.Point(8, 244)
+        Me.DetailsPanel.Location = New System.Drawing.Point(8, 20)
         Me.DetailsPanel.Name = "DetailsPanel"
         Me.DetailsPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -382,7 +387,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.FooterPanel.Controls.Add(Me.DinTextBox)
         Me.FooterPanel.Controls.Add(Me.DimensionLabel)
         Me.FooterPanel.Controls.Add(Me.UnitLabel)
-        Me.FooterPanel.Location = New System.Drawing.Point(8, 312)
+        Me.FooterPanel.Location = New System.Drawing.Point(8, 272)
         Me.FooterPanel.Name = "FooterPanel"
         Me.FooterPanel.Size = New System.Drawing.Size(446, 60)
         '
@@ -411,7 +416,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.ButtonPanel2.Controls.Add(Me.CclearStopBox)
         Me.ButtonPanel2.Controls.Add(Me.ClearanceLabel)
         Me.ButtonPanel2.Controls.Add(Me.BeffLabel)
-        Me.ButtonPanel2.Location = New System.Drawing.Point(8, 380)
+        Me.ButtonPanel2.Location = New System.Drawing.Point(8, 340)
         Me.ButtonPanel2.Name = "ButtonPanel2"
         Me.ButtonPanel2.Size = New System.Drawing.Size(592, 60)
         '
@@ -451,7 +456,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.BeffPanel.Controls.Add(Me.BfTextBox)
         Me.BeffPanel.Controls.Add(Me.BfLabel)
         Me.BeffPanel.Controls.Add(Me.BfUnitLabel)
-        Me.BeffPanel.Location = New System.Drawing.Point(8, 448)
+        Me.BeffPanel.Location = New System.Drawing.Point(8, 408)
         Me.BeffPanel.Name = "BeffPanel"
         Me.BeffPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -516,7 +521,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.BfPanel.Controls.Add(Me.RLabel)
         Me.BfPanel.Controls.Add(Me.RadiusTextBox)
         Me.BfPanel.Controls.Add(Me.RadiusLabel)
-        Me.BfPanel.Location = New System.Drawing.Point(8, 524)
+        Me.BfPanel.Location = New System.Drawing.Point(8, 484)
         Me.BfPanel.Name = "BfPanel"
         Me.BfPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -580,7 +585,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.RadiusPanel.Controls.Add(Me.ResultLabel)
         Me.RadiusPanel.Controls.Add(Me.ResultTextBox)
         Me.RadiusPanel.Controls.Add(Me.SectionPictureBox)
-        Me.RadiusPanel.Location = New System.Drawing.Point(8, 600)
+        Me.RadiusPanel.Location = New System.Drawing.Point(8, 560)
         Me.RadiusPanel.Name = "RadiusPanel"
         Me.RadiusPanel.Size = New System.Drawing.Size(738, 144)
         '
@@ -1277,20 +1282,19 @@ Partial Class FRM_ConcreteSectionsNew
         Me.MainTabs.Controls.Add(Me.ConcreteTab)
         Me.MainTabs.Controls.Add(Me.EnvironmentTab)
         Me.MainTabs.Controls.Add(Me.MainTab)
-        Me.MainTabs.Location = New System.Drawing.Point(8, 752)
+        Me.MainTabs.Location = New System.Drawing.Point(8, 712)
         Me.MainTabs.Name = "MainTabs"
-        Me.MainTabs.Size = New System.Drawing.Size(786, 1084)
+        Me.MainTabs.Size = New System.Drawing.Size(802, 1004)
         '
         'MainTab
         '
         Me.MainTab.Controls.Add(Me.DrawPictureBox)
         Me.MainTab.Controls.Add(Me.ShapeGroupBox)
-        Me.MainTab.Controls.Add(Me.ShapePanel)
         Me.MainTab.Controls.Add(Me.ReinforcementPanel)
         Me.MainTab.Controls.Add(Me.SecondaryTabs)
         Me.MainTab.Location = New System.Drawing.Point(4, 22)
         Me.MainTab.Name = "MainTab"
-        Me.MainTab.Size = New System.Drawing.Size(778, 1054)
+        Me.MainTab.Size = New System.Drawing.Size(794, 974)
         Me.MainTab.AutoScroll = True
         Me.MainTab.Text = "Main"
         '
@@ -1302,9 +1306,10 @@ Partial Class FRM_ConcreteSectionsNew
         '
         'ShapeGroupBox
         '
+        Me.ShapeGroupBox.Controls.Add(Me.ShapePanel)
         Me.ShapeGroupBox.Location = New System.Drawing.Point(8, 116)
         Me.ShapeGroupBox.Name = "ShapeGroupBox"
-        Me.ShapeGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.ShapeGroupBox.Size = New System.Drawing.Size(754, 96)
         Me.ShapeGroupBox.Text = "Shape"
         '
         'ShapePanel
@@ -1318,7 +1323,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.ShapePanel.Controls.Add(Me.ReinforcementInputBox)
         Me.ShapePanel.Controls.Add(Me.ReinforcementLabel)
         Me.ShapePanel.Controls.Add(Me.ReinforcementUnitLabel)
-        Me.ShapePanel.Location = New System.Drawing.Point(8, 184)
+        Me.ShapePanel.Location = New System.Drawing.Point(8, 20)
         Me.ShapePanel.Name = "ShapePanel"
         Me.ShapePanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1385,7 +1390,7 @@ Partial Class FRM_ConcreteSectionsNew
         '
         'ReinforcementPanel
         '
-        Me.ReinforcementPanel.Location = New System.Drawing.Point(8, 260)
+        Me.ReinforcementPanel.Location = New System.Drawing.Point(8, 220)
         Me.ReinforcementPanel.Name = "ReinforcementPanel"
         Me.ReinforcementPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -1394,29 +1399,29 @@ Partial Class FRM_ConcreteSectionsNew
         Me.SecondaryTabs.Controls.Add(Me.SecondaryTab)
         Me.SecondaryTabs.Controls.Add(Me.GfrpTabPage)
         Me.SecondaryTabs.Controls.Add(Me.TendonTab)
-        Me.SecondaryTabs.Location = New System.Drawing.Point(8, 328)
+        Me.SecondaryTabs.Location = New System.Drawing.Point(8, 288)
         Me.SecondaryTabs.Name = "SecondaryTabs"
-        Me.SecondaryTabs.Size = New System.Drawing.Size(762, 718)
+        Me.SecondaryTabs.Size = New System.Drawing.Size(778, 678)
         '
         'SecondaryTab
         '
         Me.SecondaryTab.Controls.Add(Me.LeftGroupBox)
-        Me.SecondaryTab.Controls.Add(Me.RightGroupBox)
         Me.SecondaryTab.Controls.Add(Me.StirrupPanel)
         Me.SecondaryTab.Controls.Add(Me.LeftPanel)
         Me.SecondaryTab.Controls.Add(Me.RightPanel)
         Me.SecondaryTab.Controls.Add(Me.GfrpPanel)
         Me.SecondaryTab.Location = New System.Drawing.Point(4, 22)
         Me.SecondaryTab.Name = "SecondaryTab"
-        Me.SecondaryTab.Size = New System.Drawing.Size(754, 480)
+        Me.SecondaryTab.Size = New System.Drawing.Size(770, 440)
         Me.SecondaryTab.AutoScroll = True
         Me.SecondaryTab.Text = "Secondary"
         '
         'LeftGroupBox
         '
+        Me.LeftGroupBox.Controls.Add(Me.RightGroupBox)
         Me.LeftGroupBox.Location = New System.Drawing.Point(8, 8)
         Me.LeftGroupBox.Name = "LeftGroupBox"
-        Me.LeftGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.LeftGroupBox.Size = New System.Drawing.Size(754, 108)
         Me.LeftGroupBox.Text = "Left"
         '
         'RightGroupBox
@@ -1428,7 +1433,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.RightGroupBox.Controls.Add(Me.ValidatedComboBox)
         Me.RightGroupBox.Controls.Add(Me.StirrupLegsLabel)
         Me.RightGroupBox.Controls.Add(Me.StirrupLegsComboBox)
-        Me.RightGroupBox.Location = New System.Drawing.Point(8, 76)
+        Me.RightGroupBox.Location = New System.Drawing.Point(8, 20)
         Me.RightGroupBox.Name = "RightGroupBox"
         Me.RightGroupBox.Size = New System.Drawing.Size(738, 80)
         Me.RightGroupBox.Text = "Right"
@@ -1493,7 +1498,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.StirrupPanel.Controls.Add(Me.ThirdValueBox)
         Me.StirrupPanel.Controls.Add(Me.ThirdValueLabel)
         Me.StirrupPanel.Controls.Add(Me.ThirdUnitLabel)
-        Me.StirrupPanel.Location = New System.Drawing.Point(8, 164)
+        Me.StirrupPanel.Location = New System.Drawing.Point(8, 124)
         Me.StirrupPanel.Name = "StirrupPanel"
         Me.StirrupPanel.Size = New System.Drawing.Size(738, 96)
         '
@@ -1577,7 +1582,7 @@ Partial Class FRM_ConcreteSectionsNew
         '
         'LeftPanel
         '
-        Me.LeftPanel.Location = New System.Drawing.Point(8, 268)
+        Me.LeftPanel.Location = New System.Drawing.Point(8, 228)
         Me.LeftPanel.Name = "LeftPanel"
         Me.LeftPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -1590,7 +1595,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.RightPanel.Controls.Add(Me.PrestressResetButton)
         Me.RightPanel.Controls.Add(Me.ImportDuctilePipeButton)
         Me.RightPanel.Controls.Add(Me.UseGfrpCheckBox)
-        Me.RightPanel.Location = New System.Drawing.Point(8, 336)
+        Me.RightPanel.Location = New System.Drawing.Point(8, 296)
         Me.RightPanel.Name = "RightPanel"
         Me.RightPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1646,7 +1651,7 @@ Partial Class FRM_ConcreteSectionsNew
         '
         Me.GfrpPanel.Controls.Add(Me.GfrpLabel)
         Me.GfrpPanel.Controls.Add(Me.GfrpComboBox)
-        Me.GfrpPanel.Location = New System.Drawing.Point(8, 412)
+        Me.GfrpPanel.Location = New System.Drawing.Point(8, 372)
         Me.GfrpPanel.Name = "GfrpPanel"
         Me.GfrpPanel.Size = New System.Drawing.Size(300, 60)
         '
@@ -1670,12 +1675,11 @@ Partial Class FRM_ConcreteSectionsNew
         Me.GfrpTabPage.Controls.Add(Me.MaterialGroupBox)
         Me.GfrpTabPage.Controls.Add(Me.PrestressLayoutPanel)
         Me.GfrpTabPage.Controls.Add(Me.PrestressGroupBox)
-        Me.GfrpTabPage.Controls.Add(Me.PrestressPanel)
         Me.GfrpTabPage.Controls.Add(Me.PrestressInputPanel)
         Me.GfrpTabPage.Controls.Add(Me.PrestressDataGroupBox)
         Me.GfrpTabPage.Location = New System.Drawing.Point(4, 22)
         Me.GfrpTabPage.Name = "GfrpTabPage"
-        Me.GfrpTabPage.Size = New System.Drawing.Size(754, 688)
+        Me.GfrpTabPage.Size = New System.Drawing.Size(754, 648)
         Me.GfrpTabPage.AutoScroll = True
         Me.GfrpTabPage.Text = "Gfrp"
         '
@@ -1728,9 +1732,10 @@ Partial Class FRM_ConcreteSectionsNew
         '
         'PrestressGroupBox
         '
+        Me.PrestressGroupBox.Controls.Add(Me.PrestressPanel)
         Me.PrestressGroupBox.Location = New System.Drawing.Point(8, 280)
         Me.PrestressGroupBox.Name = "PrestressGroupBox"
-        Me.PrestressGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.PrestressGroupBox.Size = New System.Drawing.Size(462, 88)
         Me.PrestressGroupBox.Text = "Prestress"
         '
         'PrestressPanel
@@ -1738,7 +1743,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.PrestressPanel.Controls.Add(Me.PrestressBTextBox)
         Me.PrestressPanel.Controls.Add(Me.PrestressBLabel)
         Me.PrestressPanel.Controls.Add(Me.PrestressNxLabel)
-        Me.PrestressPanel.Location = New System.Drawing.Point(8, 348)
+        Me.PrestressPanel.Location = New System.Drawing.Point(8, 20)
         Me.PrestressPanel.Name = "PrestressPanel"
         Me.PrestressPanel.Size = New System.Drawing.Size(446, 60)
         '
@@ -1770,7 +1775,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.PrestressInputPanel.Controls.Add(Me.PrestressDxLabel)
         Me.PrestressInputPanel.Controls.Add(Me.PrestressDyLabel)
         Me.PrestressInputPanel.Controls.Add(Me.PrestressNbarsYBox)
-        Me.PrestressInputPanel.Location = New System.Drawing.Point(8, 416)
+        Me.PrestressInputPanel.Location = New System.Drawing.Point(8, 376)
         Me.PrestressInputPanel.Name = "PrestressInputPanel"
         Me.PrestressInputPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1822,7 +1827,7 @@ Partial Class FRM_ConcreteSectionsNew
         'PrestressDataGroupBox
         '
         Me.PrestressDataGroupBox.Controls.Add(Me.PrestressBarsGrid)
-        Me.PrestressDataGroupBox.Location = New System.Drawing.Point(8, 492)
+        Me.PrestressDataGroupBox.Location = New System.Drawing.Point(8, 452)
         Me.PrestressDataGroupBox.Name = "PrestressDataGroupBox"
         Me.PrestressDataGroupBox.Size = New System.Drawing.Size(434, 188)
         Me.PrestressDataGroupBox.Text = "Prestress Data"
@@ -2093,13 +2098,12 @@ Partial Class FRM_ConcreteSectionsNew
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.AutoScroll = True
-        Me.ClientSize = New System.Drawing.Size(818, 700)
+        Me.ClientSize = New System.Drawing.Size(834, 700)
         Me.Controls.Add(Me.SectionLabel)
         Me.Controls.Add(Me.RightBottomComboBox)
         Me.Controls.Add(Me.ContentPanel)
         Me.Controls.Add(Me.HeaderPanel)
         Me.Controls.Add(Me.DetailsGroupBox)
-        Me.Controls.Add(Me.DetailsPanel)
         Me.Controls.Add(Me.FooterPanel)
         Me.Controls.Add(Me.ButtonPanel2)
         Me.Controls.Add(Me.BeffPanel)
@@ -2113,6 +2117,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.PrestressDataGroupBox.ResumeLayout(False)
         Me.PrestressInputPanel.ResumeLayout(False)
         Me.PrestressPanel.ResumeLayout(False)
+        Me.PrestressGroupBox.ResumeLayout(False)
         Me.MaterialGroupBox.ResumeLayout(False)
         Me.SectionGroupBox2.ResumeLayout(False)
         Me.GfrpContentPanel.ResumeLayout(False)
@@ -2121,9 +2126,11 @@ Partial Class FRM_ConcreteSectionsNew
         Me.RightPanel.ResumeLayout(False)
         Me.StirrupPanel.ResumeLayout(False)
         Me.RightGroupBox.ResumeLayout(False)
+        Me.LeftGroupBox.ResumeLayout(False)
         Me.SecondaryTab.ResumeLayout(False)
         Me.SecondaryTabs.ResumeLayout(False)
         Me.ShapePanel.ResumeLayout(False)
+        Me.ShapeGroupBox.ResumeLayout(False)
         Me.MainTab.ResumeLayout(False)
         Me.MainTabs.ResumeLayout(False)
         Me.FirstInputPanel.ResumeLayout(False)
@@ -2147,6 +2154,7 @@ Partial Class FRM_ConcreteSectionsNew
         Me.BeffPanel.ResumeLayout(False)
         Me.ButtonPanel2.ResumeLayout(False)
         Me.FooterPanel.ResumeLayout(False)
+        Me.DetailsGroupBox.ResumeLayout(False)
         Me.HeaderPanel.ResumeLayout(False)
         Me.ContentPanel.ResumeLayout(False)
         Me.ResumeLayout(False)

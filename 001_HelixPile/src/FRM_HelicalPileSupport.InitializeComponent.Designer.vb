@@ -321,6 +321,7 @@ Partial Class FRM_HelicalPileSupport
         Me.SectionGroupBox.SuspendLayout()
         Me.CorrosionGroupBox.SuspendLayout()
         Me.PrestressTabPage.SuspendLayout()
+        Me.PrestressGroupBox.SuspendLayout()
         Me.ProtectGroupBox.SuspendLayout()
         Me.TypeGroupBox.SuspendLayout()
         Me.ResultsTabPage.SuspendLayout()
@@ -328,16 +329,21 @@ Partial Class FRM_HelicalPileSupport
         Me.SecondCorrelationTabPage.SuspendLayout()
         Me.MainTabControl2.SuspendLayout()
         Me.SecondTabPage.SuspendLayout()
+        Me.FirstGroupBox.SuspendLayout()
+        Me.SecondGroupBox.SuspendLayout()
         Me.ThirdGroupBox.SuspendLayout()
+        Me.SupportGroup2.SuspendLayout()
         Me.DimensionGroup.SuspendLayout()
         Me.LoadGroup.SuspendLayout()
         Me.ZoneGroup.SuspendLayout()
+        Me.LengthGroup.SuspendLayout()
         Me.OptionsGroup.SuspendLayout()
         Me.ScalePanel2.SuspendLayout()
         Me.BellPanel.SuspendLayout()
         Me.SettingsTabPage.SuspendLayout()
         Me.TableTabPage.SuspendLayout()
         Me.TableGroup.SuspendLayout()
+        Me.ResultGroup.SuspendLayout()
         Me.ResultPanel2.SuspendLayout()
         Me.PlateXmlGroup.SuspendLayout()
         Me.PostTensioningGroup.SuspendLayout()
@@ -345,20 +351,29 @@ Partial Class FRM_HelicalPileSupport
         Me.ResultsGroup2.SuspendLayout()
         Me.TemplateTabPage.SuspendLayout()
         Me.ScGroup.SuspendLayout()
+        Me.LeftGroup.SuspendLayout()
+        Me.CenterGroup.SuspendLayout()
         Me.RightGroup.SuspendLayout()
         Me.MainPanel2.SuspendLayout()
         Me.OptionsPanel.SuspendLayout()
         Me.MainTabControl.SuspendLayout()
         Me.MainTabPage.SuspendLayout()
+        Me.SoilGroupBox.SuspendLayout()
+        Me.ShaftGroupBox.SuspendLayout()
         Me.LoadGroupBox.SuspendLayout()
         Me.PileGroupBox.SuspendLayout()
+        Me.ResultGroupBox.SuspendLayout()
         Me.DetailGroupBox.SuspendLayout()
+        Me.OptionGroupBox.SuspendLayout()
         Me.ResultPanel.SuspendLayout()
+        Me.GroutGroupBox.SuspendLayout()
         Me.LengthGroupBox.SuspendLayout()
         Me.AngleGroupBox.SuspendLayout()
+        Me.OffsetGroupBox.SuspendLayout()
         Me.LoadInputGroupBox.SuspendLayout()
         Me.InputGroup.SuspendLayout()
         Me.LoadGroup3.SuspendLayout()
+        Me.LayerGroup.SuspendLayout()
         Me.FinishGroup.SuspendLayout()
         Me.ConcretePanel.SuspendLayout()
         Me.FooterPanel.SuspendLayout()
@@ -601,25 +616,25 @@ Partial Class FRM_HelicalPileSupport
         'PrestressTabPage
         '
         Me.PrestressTabPage.Controls.Add(Me.PrestressGroupBox)
-        Me.PrestressTabPage.Controls.Add(Me.PrestressPanel)
         Me.PrestressTabPage.Controls.Add(Me.ProtectGroupBox)
         Me.PrestressTabPage.Controls.Add(Me.TypeGroupBox)
         Me.PrestressTabPage.Location = New System.Drawing.Point(4, 22)
         Me.PrestressTabPage.Name = "PrestressTabPage"
-        Me.PrestressTabPage.Size = New System.Drawing.Size(462, 280)
+        Me.PrestressTabPage.Size = New System.Drawing.Size(462, 240)
         Me.PrestressTabPage.AutoScroll = True
         Me.PrestressTabPage.Text = "Prestress"
         '
         'PrestressGroupBox
         '
+        Me.PrestressGroupBox.Controls.Add(Me.PrestressPanel)
         Me.PrestressGroupBox.Location = New System.Drawing.Point(8, 8)
         Me.PrestressGroupBox.Name = "PrestressGroupBox"
-        Me.PrestressGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.PrestressGroupBox.Size = New System.Drawing.Size(136, 88)
         Me.PrestressGroupBox.Text = "Prestress"
         '
         'PrestressPanel
         '
-        Me.PrestressPanel.Location = New System.Drawing.Point(8, 76)
+        Me.PrestressPanel.Location = New System.Drawing.Point(8, 20)
         Me.PrestressPanel.Name = "PrestressPanel"
         Me.PrestressPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -628,7 +643,7 @@ Partial Class FRM_HelicalPileSupport
         Me.ProtectGroupBox.Controls.Add(Me.ProtectLabel)
         Me.ProtectGroupBox.Controls.Add(Me.ProtectUnitLabel)
         Me.ProtectGroupBox.Controls.Add(Me.ProtectTextBox)
-        Me.ProtectGroupBox.Location = New System.Drawing.Point(8, 144)
+        Me.ProtectGroupBox.Location = New System.Drawing.Point(8, 104)
         Me.ProtectGroupBox.Name = "ProtectGroupBox"
         Me.ProtectGroupBox.Size = New System.Drawing.Size(446, 60)
         Me.ProtectGroupBox.Text = "Protect"
@@ -657,7 +672,7 @@ Partial Class FRM_HelicalPileSupport
         '
         Me.TypeGroupBox.Controls.Add(Me.ProtectTypeComboBox)
         Me.TypeGroupBox.Controls.Add(Me.IncludeCorrosionCheckBox)
-        Me.TypeGroupBox.Location = New System.Drawing.Point(8, 212)
+        Me.TypeGroupBox.Location = New System.Drawing.Point(8, 172)
         Me.TypeGroupBox.Name = "TypeGroupBox"
         Me.TypeGroupBox.Size = New System.Drawing.Size(300, 60)
         Me.TypeGroupBox.Text = "Type"
@@ -775,7 +790,7 @@ Partial Class FRM_HelicalPileSupport
         Me.MainTabControl2.Controls.Add(Me.TemplateTabPage)
         Me.MainTabControl2.Location = New System.Drawing.Point(8, 176)
         Me.MainTabControl2.Name = "MainTabControl2"
-        Me.MainTabControl2.Size = New System.Drawing.Size(786, 2300)
+        Me.MainTabControl2.Size = New System.Drawing.Size(802, 1940)
         '
         'FirstTabPage
         '
@@ -788,42 +803,40 @@ Partial Class FRM_HelicalPileSupport
         'SecondTabPage
         '
         Me.SecondTabPage.Controls.Add(Me.FirstGroupBox)
-        Me.SecondTabPage.Controls.Add(Me.SecondGroupBox)
-        Me.SecondTabPage.Controls.Add(Me.ThirdGroupBox)
         Me.SecondTabPage.Controls.Add(Me.SupportGroup2)
-        Me.SecondTabPage.Controls.Add(Me.DimensionGroup)
         Me.SecondTabPage.Controls.Add(Me.LoadGroup)
         Me.SecondTabPage.Controls.Add(Me.ZoneGroup)
         Me.SecondTabPage.Controls.Add(Me.LengthGroup)
-        Me.SecondTabPage.Controls.Add(Me.OptionsGroup)
         Me.SecondTabPage.Controls.Add(Me.ScalePanel2)
         Me.SecondTabPage.Controls.Add(Me.FirstPanel)
         Me.SecondTabPage.Controls.Add(Me.BellPanel)
         Me.SecondTabPage.Controls.Add(Me.BellOptionPanel)
         Me.SecondTabPage.Location = New System.Drawing.Point(4, 22)
         Me.SecondTabPage.Name = "SecondTabPage"
-        Me.SecondTabPage.Size = New System.Drawing.Size(754, 1073)
+        Me.SecondTabPage.Size = New System.Drawing.Size(754, 913)
         Me.SecondTabPage.AutoScroll = True
         Me.SecondTabPage.Text = "Second"
         '
         'FirstGroupBox
         '
+        Me.FirstGroupBox.Controls.Add(Me.SecondGroupBox)
         Me.FirstGroupBox.Location = New System.Drawing.Point(8, 8)
         Me.FirstGroupBox.Name = "FirstGroupBox"
-        Me.FirstGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.FirstGroupBox.Size = New System.Drawing.Size(466, 244)
         Me.FirstGroupBox.Text = "First"
         '
         'SecondGroupBox
         '
-        Me.SecondGroupBox.Location = New System.Drawing.Point(8, 76)
+        Me.SecondGroupBox.Controls.Add(Me.ThirdGroupBox)
+        Me.SecondGroupBox.Location = New System.Drawing.Point(8, 20)
         Me.SecondGroupBox.Name = "SecondGroupBox"
-        Me.SecondGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.SecondGroupBox.Size = New System.Drawing.Size(450, 216)
         Me.SecondGroupBox.Text = "Second"
         '
         'ThirdGroupBox
         '
         Me.ThirdGroupBox.Controls.Add(Me.CellGrid)
-        Me.ThirdGroupBox.Location = New System.Drawing.Point(8, 144)
+        Me.ThirdGroupBox.Location = New System.Drawing.Point(8, 20)
         Me.ThirdGroupBox.Name = "ThirdGroupBox"
         Me.ThirdGroupBox.Size = New System.Drawing.Size(434, 188)
         Me.ThirdGroupBox.Text = "Third"
@@ -837,9 +850,10 @@ Partial Class FRM_HelicalPileSupport
         '
         'SupportGroup2
         '
-        Me.SupportGroup2.Location = New System.Drawing.Point(8, 340)
+        Me.SupportGroup2.Controls.Add(Me.DimensionGroup)
+        Me.SupportGroup2.Location = New System.Drawing.Point(8, 260)
         Me.SupportGroup2.Name = "SupportGroup2"
-        Me.SupportGroup2.Size = New System.Drawing.Size(120, 60)
+        Me.SupportGroup2.Size = New System.Drawing.Size(462, 88)
         Me.SupportGroup2.Text = "Support 2"
         '
         'DimensionGroup
@@ -847,7 +861,7 @@ Partial Class FRM_HelicalPileSupport
         Me.DimensionGroup.Controls.Add(Me.HeadingLabel)
         Me.DimensionGroup.Controls.Add(Me.AngleTextBox2)
         Me.DimensionGroup.Controls.Add(Me.AngleUnitLabel2)
-        Me.DimensionGroup.Location = New System.Drawing.Point(8, 408)
+        Me.DimensionGroup.Location = New System.Drawing.Point(8, 20)
         Me.DimensionGroup.Name = "DimensionGroup"
         Me.DimensionGroup.Size = New System.Drawing.Size(446, 60)
         Me.DimensionGroup.Text = "Dimension"
@@ -880,7 +894,7 @@ Partial Class FRM_HelicalPileSupport
         Me.LoadGroup.Controls.Add(Me.XTextBox2)
         Me.LoadGroup.Controls.Add(Me.XUnitLabel2)
         Me.LoadGroup.Controls.Add(Me.ZTextBox2)
-        Me.LoadGroup.Location = New System.Drawing.Point(8, 476)
+        Me.LoadGroup.Location = New System.Drawing.Point(8, 356)
         Me.LoadGroup.Name = "LoadGroup"
         Me.LoadGroup.Size = New System.Drawing.Size(738, 80)
         Me.LoadGroup.Text = "Load"
@@ -931,7 +945,7 @@ Partial Class FRM_HelicalPileSupport
         Me.ZoneGroup.Controls.Add(Me.FixedLengthTextBox2)
         Me.ZoneGroup.Controls.Add(Me.FixedLengthLabel2)
         Me.ZoneGroup.Controls.Add(Me.FreeLengthTextBox3)
-        Me.ZoneGroup.Location = New System.Drawing.Point(8, 564)
+        Me.ZoneGroup.Location = New System.Drawing.Point(8, 444)
         Me.ZoneGroup.Name = "ZoneGroup"
         Me.ZoneGroup.Size = New System.Drawing.Size(738, 80)
         Me.ZoneGroup.Text = "Zone"
@@ -976,16 +990,17 @@ Partial Class FRM_HelicalPileSupport
         '
         'LengthGroup
         '
-        Me.LengthGroup.Location = New System.Drawing.Point(8, 652)
+        Me.LengthGroup.Controls.Add(Me.OptionsGroup)
+        Me.LengthGroup.Location = New System.Drawing.Point(8, 532)
         Me.LengthGroup.Name = "LengthGroup"
-        Me.LengthGroup.Size = New System.Drawing.Size(120, 60)
+        Me.LengthGroup.Size = New System.Drawing.Size(336, 101)
         Me.LengthGroup.Text = "Length"
         '
         'OptionsGroup
         '
         Me.OptionsGroup.Controls.Add(Me.ScaleToFitCheckBox)
         Me.OptionsGroup.Controls.Add(Me.ScaleSlider)
-        Me.OptionsGroup.Location = New System.Drawing.Point(8, 720)
+        Me.OptionsGroup.Location = New System.Drawing.Point(8, 20)
         Me.OptionsGroup.Name = "OptionsGroup"
         Me.OptionsGroup.Size = New System.Drawing.Size(320, 73)
         Me.OptionsGroup.Text = "Options"
@@ -1009,7 +1024,7 @@ Partial Class FRM_HelicalPileSupport
         Me.ScalePanel2.Controls.Add(Me.PileTypeLabel)
         Me.ScalePanel2.Controls.Add(Me.MethodComboBox)
         Me.ScalePanel2.Controls.Add(Me.MethodLabel)
-        Me.ScalePanel2.Location = New System.Drawing.Point(8, 801)
+        Me.ScalePanel2.Location = New System.Drawing.Point(8, 641)
         Me.ScalePanel2.Name = "ScalePanel2"
         Me.ScalePanel2.Size = New System.Drawing.Size(592, 60)
         '
@@ -1041,7 +1056,7 @@ Partial Class FRM_HelicalPileSupport
         '
         'FirstPanel
         '
-        Me.FirstPanel.Location = New System.Drawing.Point(8, 869)
+        Me.FirstPanel.Location = New System.Drawing.Point(8, 709)
         Me.FirstPanel.Name = "FirstPanel"
         Me.FirstPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -1050,7 +1065,7 @@ Partial Class FRM_HelicalPileSupport
         Me.BellPanel.Controls.Add(Me.UseBellCheckBox)
         Me.BellPanel.Controls.Add(Me.EditBellButton)
         Me.BellPanel.Controls.Add(Me.BellOptionCheckBox)
-        Me.BellPanel.Location = New System.Drawing.Point(8, 937)
+        Me.BellPanel.Location = New System.Drawing.Point(8, 777)
         Me.BellPanel.Name = "BellPanel"
         Me.BellPanel.Size = New System.Drawing.Size(446, 60)
         '
@@ -1077,7 +1092,7 @@ Partial Class FRM_HelicalPileSupport
         '
         'BellOptionPanel
         '
-        Me.BellOptionPanel.Location = New System.Drawing.Point(8, 1005)
+        Me.BellOptionPanel.Location = New System.Drawing.Point(8, 845)
         Me.BellOptionPanel.Name = "BellOptionPanel"
         Me.BellOptionPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -1138,14 +1153,13 @@ Partial Class FRM_HelicalPileSupport
         '
         Me.TableTabPage.Controls.Add(Me.TableGroup)
         Me.TableTabPage.Controls.Add(Me.ResultGroup)
-        Me.TableTabPage.Controls.Add(Me.ResultPanel2)
         Me.TableTabPage.Controls.Add(Me.PlateXmlGroup)
         Me.TableTabPage.Controls.Add(Me.PostTensioningGroup)
         Me.TableTabPage.Controls.Add(Me.LoadGroup2)
         Me.TableTabPage.Controls.Add(Me.ResultsGroup2)
         Me.TableTabPage.Location = New System.Drawing.Point(4, 22)
         Me.TableTabPage.Name = "TableTabPage"
-        Me.TableTabPage.Size = New System.Drawing.Size(754, 1008)
+        Me.TableTabPage.Size = New System.Drawing.Size(770, 968)
         Me.TableTabPage.AutoScroll = True
         Me.TableTabPage.Text = "Table"
         '
@@ -1180,9 +1194,10 @@ Partial Class FRM_HelicalPileSupport
         '
         'ResultGroup
         '
+        Me.ResultGroup.Controls.Add(Me.ResultPanel2)
         Me.ResultGroup.Location = New System.Drawing.Point(8, 76)
         Me.ResultGroup.Name = "ResultGroup"
-        Me.ResultGroup.Size = New System.Drawing.Size(120, 60)
+        Me.ResultGroup.Size = New System.Drawing.Size(754, 316)
         Me.ResultGroup.Text = "Result"
         '
         'ResultPanel2
@@ -1209,7 +1224,7 @@ Partial Class FRM_HelicalPileSupport
         Me.ResultPanel2.Controls.Add(Me.TitleLabel2)
         Me.ResultPanel2.Controls.Add(Me.SubtitleLabel)
         Me.ResultPanel2.Controls.Add(Me.PlateXmlGrid)
-        Me.ResultPanel2.Location = New System.Drawing.Point(8, 144)
+        Me.ResultPanel2.Location = New System.Drawing.Point(8, 20)
         Me.ResultPanel2.Name = "ResultPanel2"
         Me.ResultPanel2.Size = New System.Drawing.Size(738, 288)
         '
@@ -1382,7 +1397,7 @@ Partial Class FRM_HelicalPileSupport
         Me.PlateXmlGroup.Controls.Add(Me.PlateXmlLabel16)
         Me.PlateXmlGroup.Controls.Add(Me.PlateXmlLabel17)
         Me.PlateXmlGroup.Controls.Add(Me.PlateXmlLabel18)
-        Me.PlateXmlGroup.Location = New System.Drawing.Point(8, 440)
+        Me.PlateXmlGroup.Location = New System.Drawing.Point(8, 400)
         Me.PlateXmlGroup.Name = "PlateXmlGroup"
         Me.PlateXmlGroup.Size = New System.Drawing.Size(738, 136)
         Me.PlateXmlGroup.Text = "Plate Xml"
@@ -1512,7 +1527,7 @@ Partial Class FRM_HelicalPileSupport
         Me.PostTensioningGroup.Controls.Add(Me.PostTensioningLabel07)
         Me.PostTensioningGroup.Controls.Add(Me.PostTensioningLabel08)
         Me.PostTensioningGroup.Controls.Add(Me.PostTensioningLabel09)
-        Me.PostTensioningGroup.Location = New System.Drawing.Point(8, 584)
+        Me.PostTensioningGroup.Location = New System.Drawing.Point(8, 544)
         Me.PostTensioningGroup.Name = "PostTensioningGroup"
         Me.PostTensioningGroup.Size = New System.Drawing.Size(738, 80)
         Me.PostTensioningGroup.Text = "Post Tensioning"
@@ -1604,7 +1619,7 @@ Partial Class FRM_HelicalPileSupport
         Me.LoadGroup2.Controls.Add(Me.ResultsLabel02)
         Me.LoadGroup2.Controls.Add(Me.PostTensioningTextBox)
         Me.LoadGroup2.Controls.Add(Me.ResultsLabel03)
-        Me.LoadGroup2.Location = New System.Drawing.Point(8, 672)
+        Me.LoadGroup2.Location = New System.Drawing.Point(8, 632)
         Me.LoadGroup2.Name = "LoadGroup2"
         Me.LoadGroup2.Size = New System.Drawing.Size(738, 192)
         Me.LoadGroup2.Text = "Load 2"
@@ -1791,7 +1806,7 @@ Partial Class FRM_HelicalPileSupport
         Me.ResultsGroup2.Controls.Add(Me.TemplatePictureBox)
         Me.ResultsGroup2.Controls.Add(Me.TemplateLabel)
         Me.ResultsGroup2.Controls.Add(Me.TemplateComboBox)
-        Me.ResultsGroup2.Location = New System.Drawing.Point(8, 872)
+        Me.ResultsGroup2.Location = New System.Drawing.Point(8, 832)
         Me.ResultsGroup2.Name = "ResultsGroup2"
         Me.ResultsGroup2.Size = New System.Drawing.Size(718, 128)
         Me.ResultsGroup2.Text = "Results 2"
@@ -1832,14 +1847,12 @@ Partial Class FRM_HelicalPileSupport
         '
         Me.TemplateTabPage.Controls.Add(Me.ScGroup)
         Me.TemplateTabPage.Controls.Add(Me.LeftGroup)
-        Me.TemplateTabPage.Controls.Add(Me.CenterGroup)
-        Me.TemplateTabPage.Controls.Add(Me.RightGroup)
         Me.TemplateTabPage.Controls.Add(Me.MainPanel2)
         Me.TemplateTabPage.Controls.Add(Me.OptionsPanel)
         Me.TemplateTabPage.Controls.Add(Me.MainTabControl)
         Me.TemplateTabPage.Location = New System.Drawing.Point(4, 22)
         Me.TemplateTabPage.Name = "TemplateTabPage"
-        Me.TemplateTabPage.Size = New System.Drawing.Size(778, 2270)
+        Me.TemplateTabPage.Size = New System.Drawing.Size(794, 1910)
         Me.TemplateTabPage.AutoScroll = True
         Me.TemplateTabPage.Text = "Template"
         '
@@ -1860,23 +1873,25 @@ Partial Class FRM_HelicalPileSupport
         '
         'LeftGroup
         '
+        Me.LeftGroup.Controls.Add(Me.CenterGroup)
         Me.LeftGroup.Location = New System.Drawing.Point(8, 204)
         Me.LeftGroup.Name = "LeftGroup"
-        Me.LeftGroup.Size = New System.Drawing.Size(120, 60)
+        Me.LeftGroup.Size = New System.Drawing.Size(332, 116)
         Me.LeftGroup.Text = "Left"
         '
         'CenterGroup
         '
-        Me.CenterGroup.Location = New System.Drawing.Point(8, 272)
+        Me.CenterGroup.Controls.Add(Me.RightGroup)
+        Me.CenterGroup.Location = New System.Drawing.Point(8, 20)
         Me.CenterGroup.Name = "CenterGroup"
-        Me.CenterGroup.Size = New System.Drawing.Size(120, 60)
+        Me.CenterGroup.Size = New System.Drawing.Size(316, 88)
         Me.CenterGroup.Text = "Center"
         '
         'RightGroup
         '
         Me.RightGroup.Controls.Add(Me.InfoLabel)
         Me.RightGroup.Controls.Add(Me.InfoTextBox)
-        Me.RightGroup.Location = New System.Drawing.Point(8, 340)
+        Me.RightGroup.Location = New System.Drawing.Point(8, 20)
         Me.RightGroup.Name = "RightGroup"
         Me.RightGroup.Size = New System.Drawing.Size(300, 60)
         Me.RightGroup.Text = "Right"
@@ -1903,7 +1918,7 @@ Partial Class FRM_HelicalPileSupport
         Me.MainPanel2.Controls.Add(Me.OkButton)
         Me.MainPanel2.Controls.Add(Me.CancelButton2)
         Me.MainPanel2.Controls.Add(Me.ShowCalcsButton)
-        Me.MainPanel2.Location = New System.Drawing.Point(8, 408)
+        Me.MainPanel2.Location = New System.Drawing.Point(8, 328)
         Me.MainPanel2.Name = "MainPanel2"
         Me.MainPanel2.Size = New System.Drawing.Size(592, 60)
         '
@@ -1988,7 +2003,7 @@ Partial Class FRM_HelicalPileSupport
         'OptionsPanel
         '
         Me.OptionsPanel.Controls.Add(Me.GroutOptionCheckBox)
-        Me.OptionsPanel.Location = New System.Drawing.Point(8, 476)
+        Me.OptionsPanel.Location = New System.Drawing.Point(8, 396)
         Me.OptionsPanel.Name = "OptionsPanel"
         Me.OptionsPanel.Size = New System.Drawing.Size(154, 60)
         '
@@ -2002,57 +2017,52 @@ Partial Class FRM_HelicalPileSupport
         'MainTabControl
         '
         Me.MainTabControl.Controls.Add(Me.MainTabPage)
-        Me.MainTabControl.Location = New System.Drawing.Point(8, 544)
+        Me.MainTabControl.Location = New System.Drawing.Point(8, 464)
         Me.MainTabControl.Name = "MainTabControl"
-        Me.MainTabControl.Size = New System.Drawing.Size(762, 1718)
+        Me.MainTabControl.Size = New System.Drawing.Size(778, 1438)
         '
         'MainTabPage
         '
         Me.MainTabPage.Controls.Add(Me.SoilGroupBox)
-        Me.MainTabPage.Controls.Add(Me.ShaftGroupBox)
-        Me.MainTabPage.Controls.Add(Me.LoadGroupBox)
         Me.MainTabPage.Controls.Add(Me.PileGroupBox)
         Me.MainTabPage.Controls.Add(Me.ResultGroupBox)
-        Me.MainTabPage.Controls.Add(Me.DetailGroupBox)
         Me.MainTabPage.Controls.Add(Me.OptionGroupBox)
-        Me.MainTabPage.Controls.Add(Me.InputPanel)
         Me.MainTabPage.Controls.Add(Me.ResultPanel)
         Me.MainTabPage.Controls.Add(Me.GroutGroupBox)
-        Me.MainTabPage.Controls.Add(Me.LengthGroupBox)
         Me.MainTabPage.Controls.Add(Me.AngleGroupBox)
         Me.MainTabPage.Controls.Add(Me.OffsetGroupBox)
-        Me.MainTabPage.Controls.Add(Me.LoadInputGroupBox)
         Me.MainTabPage.Controls.Add(Me.InputGroup)
         Me.MainTabPage.Controls.Add(Me.LoadGroup3)
         Me.MainTabPage.Controls.Add(Me.LayerGroup)
-        Me.MainTabPage.Controls.Add(Me.FinishGroup)
         Me.MainTabPage.Controls.Add(Me.ConcretePanel)
         Me.MainTabPage.Controls.Add(Me.ButtonPanel)
         Me.MainTabPage.Controls.Add(Me.FooterPanel)
         Me.MainTabPage.Location = New System.Drawing.Point(4, 22)
         Me.MainTabPage.Name = "MainTabPage"
-        Me.MainTabPage.Size = New System.Drawing.Size(754, 1688)
+        Me.MainTabPage.Size = New System.Drawing.Size(770, 1408)
         Me.MainTabPage.AutoScroll = True
         Me.MainTabPage.Text = "Main"
         '
         'SoilGroupBox
         '
+        Me.SoilGroupBox.Controls.Add(Me.ShaftGroupBox)
         Me.SoilGroupBox.Location = New System.Drawing.Point(8, 8)
         Me.SoilGroupBox.Name = "SoilGroupBox"
-        Me.SoilGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.SoilGroupBox.Size = New System.Drawing.Size(166, 184)
         Me.SoilGroupBox.Text = "Soil"
         '
         'ShaftGroupBox
         '
-        Me.ShaftGroupBox.Location = New System.Drawing.Point(8, 76)
+        Me.ShaftGroupBox.Controls.Add(Me.LoadGroupBox)
+        Me.ShaftGroupBox.Location = New System.Drawing.Point(8, 20)
         Me.ShaftGroupBox.Name = "ShaftGroupBox"
-        Me.ShaftGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.ShaftGroupBox.Size = New System.Drawing.Size(150, 156)
         Me.ShaftGroupBox.Text = "Shaft"
         '
         'LoadGroupBox
         '
         Me.LoadGroupBox.Controls.Add(Me.SectionPictureBox)
-        Me.LoadGroupBox.Location = New System.Drawing.Point(8, 144)
+        Me.LoadGroupBox.Location = New System.Drawing.Point(8, 20)
         Me.LoadGroupBox.Name = "LoadGroupBox"
         Me.LoadGroupBox.Size = New System.Drawing.Size(134, 128)
         Me.LoadGroupBox.Text = "Load"
@@ -2066,7 +2076,7 @@ Partial Class FRM_HelicalPileSupport
         'PileGroupBox
         '
         Me.PileGroupBox.Controls.Add(Me.PilePictureBox)
-        Me.PileGroupBox.Location = New System.Drawing.Point(8, 280)
+        Me.PileGroupBox.Location = New System.Drawing.Point(8, 200)
         Me.PileGroupBox.Name = "PileGroupBox"
         Me.PileGroupBox.Size = New System.Drawing.Size(134, 128)
         Me.PileGroupBox.Text = "Pile"
@@ -2079,16 +2089,17 @@ Partial Class FRM_HelicalPileSupport
         '
         'ResultGroupBox
         '
-        Me.ResultGroupBox.Location = New System.Drawing.Point(8, 416)
+        Me.ResultGroupBox.Controls.Add(Me.DetailGroupBox)
+        Me.ResultGroupBox.Location = New System.Drawing.Point(8, 336)
         Me.ResultGroupBox.Name = "ResultGroupBox"
-        Me.ResultGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.ResultGroupBox.Size = New System.Drawing.Size(316, 88)
         Me.ResultGroupBox.Text = "Result"
         '
         'DetailGroupBox
         '
         Me.DetailGroupBox.Controls.Add(Me.PileTypeComboBox)
         Me.DetailGroupBox.Controls.Add(Me.ShaftOptionCheckBox)
-        Me.DetailGroupBox.Location = New System.Drawing.Point(8, 484)
+        Me.DetailGroupBox.Location = New System.Drawing.Point(8, 20)
         Me.DetailGroupBox.Name = "DetailGroupBox"
         Me.DetailGroupBox.Size = New System.Drawing.Size(300, 60)
         Me.DetailGroupBox.Text = "Detail"
@@ -2108,14 +2119,15 @@ Partial Class FRM_HelicalPileSupport
         '
         'OptionGroupBox
         '
-        Me.OptionGroupBox.Location = New System.Drawing.Point(8, 552)
+        Me.OptionGroupBox.Controls.Add(Me.InputPanel)
+        Me.OptionGroupBox.Location = New System.Drawing.Point(8, 432)
         Me.OptionGroupBox.Name = "OptionGroupBox"
-        Me.OptionGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.OptionGroupBox.Size = New System.Drawing.Size(136, 88)
         Me.OptionGroupBox.Text = "Option"
         '
         'InputPanel
         '
-        Me.InputPanel.Location = New System.Drawing.Point(8, 620)
+        Me.InputPanel.Location = New System.Drawing.Point(8, 20)
         Me.InputPanel.Name = "InputPanel"
         Me.InputPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -2129,7 +2141,7 @@ Partial Class FRM_HelicalPileSupport
         Me.ResultPanel.Controls.Add(Me.DgroutBox)
         Me.ResultPanel.Controls.Add(Me.DgroutUnitLabel)
         Me.ResultPanel.Controls.Add(Me.ShaftIsGroutedCheckBox)
-        Me.ResultPanel.Location = New System.Drawing.Point(8, 688)
+        Me.ResultPanel.Location = New System.Drawing.Point(8, 528)
         Me.ResultPanel.Name = "ResultPanel"
         Me.ResultPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -2187,9 +2199,10 @@ Partial Class FRM_HelicalPileSupport
         '
         'GroutGroupBox
         '
-        Me.GroutGroupBox.Location = New System.Drawing.Point(8, 764)
+        Me.GroutGroupBox.Controls.Add(Me.LengthGroupBox)
+        Me.GroutGroupBox.Location = New System.Drawing.Point(8, 604)
         Me.GroutGroupBox.Name = "GroutGroupBox"
-        Me.GroutGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.GroutGroupBox.Size = New System.Drawing.Size(462, 88)
         Me.GroutGroupBox.Text = "Grout"
         '
         'LengthGroupBox
@@ -2197,7 +2210,7 @@ Partial Class FRM_HelicalPileSupport
         Me.LengthGroupBox.Controls.Add(Me.AngleLabel)
         Me.LengthGroupBox.Controls.Add(Me.AngleTextBox)
         Me.LengthGroupBox.Controls.Add(Me.AngleUnitLabel)
-        Me.LengthGroupBox.Location = New System.Drawing.Point(8, 832)
+        Me.LengthGroupBox.Location = New System.Drawing.Point(8, 20)
         Me.LengthGroupBox.Name = "LengthGroupBox"
         Me.LengthGroupBox.Size = New System.Drawing.Size(446, 60)
         Me.LengthGroupBox.Text = "Length"
@@ -2230,7 +2243,7 @@ Partial Class FRM_HelicalPileSupport
         Me.AngleGroupBox.Controls.Add(Me.XTextBox)
         Me.AngleGroupBox.Controls.Add(Me.XUnitLabel)
         Me.AngleGroupBox.Controls.Add(Me.ZTextBox)
-        Me.AngleGroupBox.Location = New System.Drawing.Point(8, 900)
+        Me.AngleGroupBox.Location = New System.Drawing.Point(8, 700)
         Me.AngleGroupBox.Name = "AngleGroupBox"
         Me.AngleGroupBox.Size = New System.Drawing.Size(738, 80)
         Me.AngleGroupBox.Text = "Angle"
@@ -2275,9 +2288,10 @@ Partial Class FRM_HelicalPileSupport
         '
         'OffsetGroupBox
         '
-        Me.OffsetGroupBox.Location = New System.Drawing.Point(8, 988)
+        Me.OffsetGroupBox.Controls.Add(Me.LoadInputGroupBox)
+        Me.OffsetGroupBox.Location = New System.Drawing.Point(8, 788)
         Me.OffsetGroupBox.Name = "OffsetGroupBox"
-        Me.OffsetGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.OffsetGroupBox.Size = New System.Drawing.Size(754, 108)
         Me.OffsetGroupBox.Text = "Offset"
         '
         'LoadInputGroupBox
@@ -2288,7 +2302,7 @@ Partial Class FRM_HelicalPileSupport
         Me.LoadInputGroupBox.Controls.Add(Me.ExternalLengthLabel)
         Me.LoadInputGroupBox.Controls.Add(Me.ExternalLengthUnitLabel)
         Me.LoadInputGroupBox.Controls.Add(Me.TitleLabel3)
-        Me.LoadInputGroupBox.Location = New System.Drawing.Point(8, 1056)
+        Me.LoadInputGroupBox.Location = New System.Drawing.Point(8, 20)
         Me.LoadInputGroupBox.Name = "LoadInputGroupBox"
         Me.LoadInputGroupBox.Size = New System.Drawing.Size(738, 80)
         '
@@ -2338,7 +2352,7 @@ Partial Class FRM_HelicalPileSupport
         Me.InputGroup.Controls.Add(Me.PileXTextBox)
         Me.InputGroup.Controls.Add(Me.UnitLabel)
         Me.InputGroup.Controls.Add(Me.PileZTextBox)
-        Me.InputGroup.Location = New System.Drawing.Point(8, 1144)
+        Me.InputGroup.Location = New System.Drawing.Point(8, 904)
         Me.InputGroup.Name = "InputGroup"
         Me.InputGroup.Size = New System.Drawing.Size(738, 80)
         Me.InputGroup.Text = "Input"
@@ -2386,7 +2400,7 @@ Partial Class FRM_HelicalPileSupport
         Me.LoadGroup3.Controls.Add(Me.LoadLabel2)
         Me.LoadGroup3.Controls.Add(Me.MomentLabel)
         Me.LoadGroup3.Controls.Add(Me.MomentTextBox)
-        Me.LoadGroup3.Location = New System.Drawing.Point(8, 1232)
+        Me.LoadGroup3.Location = New System.Drawing.Point(8, 992)
         Me.LoadGroup3.Name = "LoadGroup3"
         Me.LoadGroup3.Size = New System.Drawing.Size(446, 60)
         Me.LoadGroup3.Text = "Load 3"
@@ -2412,9 +2426,10 @@ Partial Class FRM_HelicalPileSupport
         '
         'LayerGroup
         '
-        Me.LayerGroup.Location = New System.Drawing.Point(8, 1300)
+        Me.LayerGroup.Controls.Add(Me.FinishGroup)
+        Me.LayerGroup.Location = New System.Drawing.Point(8, 1060)
         Me.LayerGroup.Name = "LayerGroup"
-        Me.LayerGroup.Size = New System.Drawing.Size(120, 60)
+        Me.LayerGroup.Size = New System.Drawing.Size(754, 136)
         Me.LayerGroup.Text = "Layer"
         '
         'LayerDepthColumn
@@ -2470,7 +2485,7 @@ Partial Class FRM_HelicalPileSupport
         Me.FinishGroup.Controls.Add(Me.DriveSequenceBox)
         Me.FinishGroup.Controls.Add(Me.DriveLabel2)
         Me.FinishGroup.Controls.Add(Me.DriveSequence2Box)
-        Me.FinishGroup.Location = New System.Drawing.Point(8, 1368)
+        Me.FinishGroup.Location = New System.Drawing.Point(8, 20)
         Me.FinishGroup.Name = "FinishGroup"
         Me.FinishGroup.Size = New System.Drawing.Size(738, 108)
         Me.FinishGroup.Text = "Finish"
@@ -2553,7 +2568,7 @@ Partial Class FRM_HelicalPileSupport
         Me.ConcretePanel.Controls.Add(Me.BottomCleanOutBox)
         Me.ConcretePanel.Controls.Add(Me.BottomLabel2)
         Me.ConcretePanel.Controls.Add(Me.BottomBox)
-        Me.ConcretePanel.Location = New System.Drawing.Point(8, 1484)
+        Me.ConcretePanel.Location = New System.Drawing.Point(8, 1204)
         Me.ConcretePanel.Name = "ConcretePanel"
         Me.ConcretePanel.Size = New System.Drawing.Size(738, 60)
         '
@@ -2591,7 +2606,7 @@ Partial Class FRM_HelicalPileSupport
         '
         'ButtonPanel
         '
-        Me.ButtonPanel.Location = New System.Drawing.Point(8, 1552)
+        Me.ButtonPanel.Location = New System.Drawing.Point(8, 1272)
         Me.ButtonPanel.Name = "ButtonPanel"
         Me.ButtonPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -2602,7 +2617,7 @@ Partial Class FRM_HelicalPileSupport
         Me.FooterPanel.Controls.Add(Me.ExternalLengthTextBox)
         Me.FooterPanel.Controls.Add(Me.TXT_LuH)
         Me.FooterPanel.Controls.Add(Me.TXT_LuV)
-        Me.FooterPanel.Location = New System.Drawing.Point(8, 1620)
+        Me.FooterPanel.Location = New System.Drawing.Point(8, 1340)
         Me.FooterPanel.Name = "FooterPanel"
         Me.FooterPanel.Size = New System.Drawing.Size(738, 60)
         '
@@ -2660,7 +2675,7 @@ Partial Class FRM_HelicalPileSupport
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.AutoScroll = True
-        Me.ClientSize = New System.Drawing.Size(818, 700)
+        Me.ClientSize = New System.Drawing.Size(834, 700)
         Me.Controls.Add(Me.FixedLengthLabel)
         Me.Controls.Add(Me.FixedLengthTextBox)
         Me.Controls.Add(Me.FreeLengthLabel)
@@ -2672,20 +2687,29 @@ Partial Class FRM_HelicalPileSupport
         Me.FooterPanel.ResumeLayout(False)
         Me.ConcretePanel.ResumeLayout(False)
         Me.FinishGroup.ResumeLayout(False)
+        Me.LayerGroup.ResumeLayout(False)
         Me.LoadGroup3.ResumeLayout(False)
         Me.InputGroup.ResumeLayout(False)
         Me.LoadInputGroupBox.ResumeLayout(False)
+        Me.OffsetGroupBox.ResumeLayout(False)
         Me.AngleGroupBox.ResumeLayout(False)
         Me.LengthGroupBox.ResumeLayout(False)
+        Me.GroutGroupBox.ResumeLayout(False)
         Me.ResultPanel.ResumeLayout(False)
+        Me.OptionGroupBox.ResumeLayout(False)
         Me.DetailGroupBox.ResumeLayout(False)
+        Me.ResultGroupBox.ResumeLayout(False)
         Me.PileGroupBox.ResumeLayout(False)
         Me.LoadGroupBox.ResumeLayout(False)
+        Me.ShaftGroupBox.ResumeLayout(False)
+        Me.SoilGroupBox.ResumeLayout(False)
         Me.MainTabPage.ResumeLayout(False)
         Me.MainTabControl.ResumeLayout(False)
         Me.OptionsPanel.ResumeLayout(False)
         Me.MainPanel2.ResumeLayout(False)
         Me.RightGroup.ResumeLayout(False)
+        Me.CenterGroup.ResumeLayout(False)
+        Me.LeftGroup.ResumeLayout(False)
         Me.ScGroup.ResumeLayout(False)
         Me.TemplateTabPage.ResumeLayout(False)
         Me.ResultsGroup2.ResumeLayout(False)
@@ -2693,16 +2717,21 @@ Partial Class FRM_HelicalPileSupport
         Me.PostTensioningGroup.ResumeLayout(False)
         Me.PlateXmlGroup.ResumeLayout(False)
         Me.ResultPanel2.ResumeLayout(False)
+        Me.ResultGroup.ResumeLayout(False)
         Me.TableGroup.ResumeLayout(False)
         Me.TableTabPage.ResumeLayout(False)
         Me.SettingsTabPage.ResumeLayout(False)
         Me.BellPanel.ResumeLayout(False)
         Me.ScalePanel2.ResumeLayout(False)
         Me.OptionsGroup.ResumeLayout(False)
+        Me.LengthGroup.ResumeLayout(False)
         Me.ZoneGroup.ResumeLayout(False)
         Me.LoadGroup.ResumeLayout(False)
         Me.DimensionGroup.ResumeLayout(False)
+        Me.SupportGroup2.ResumeLayout(False)
         Me.ThirdGroupBox.ResumeLayout(False)
+        Me.SecondGroupBox.ResumeLayout(False)
+        Me.FirstGroupBox.ResumeLayout(False)
         Me.SecondTabPage.ResumeLayout(False)
         Me.MainTabControl2.ResumeLayout(False)
         Me.SecondCorrelationTabPage.ResumeLayout(False)
@@ -2710,6 +2739,7 @@ Partial Class FRM_HelicalPileSupport
         Me.ResultsTabPage.ResumeLayout(False)
         Me.TypeGroupBox.ResumeLayout(False)
         Me.ProtectGroupBox.ResumeLayout(False)
+        Me.PrestressGroupBox.ResumeLayout(False)
         Me.PrestressTabPage.ResumeLayout(False)
         Me.CorrosionGroupBox.ResumeLayout(False)
         Me.SectionGroupBox.ResumeLayout(False)

@@ -381,6 +381,7 @@ Partial Class FRM_HelicalWizard
         Me.HelicalTypeGroupBox.SuspendLayout()
         Me.HelicalPilePanel.SuspendLayout()
         Me.FixedLengthPanel.SuspendLayout()
+        Me.ResultGroupBox.SuspendLayout()
         Me.ResultPanel.SuspendLayout()
         Me.MaterialPanel.SuspendLayout()
         Me.TitlePanel.SuspendLayout()
@@ -396,15 +397,19 @@ Partial Class FRM_HelicalWizard
         Me.PipeSettingsPanel.SuspendLayout()
         Me.PipeDiagramPanel.SuspendLayout()
         Me.CorrosionTabPage.SuspendLayout()
+        Me.CorrosionGroup.SuspendLayout()
+        Me.PileSectionGroup.SuspendLayout()
         Me.PileShapeGroup.SuspendLayout()
         Me.ExaminationTabPage.SuspendLayout()
         Me.ExaminationGroup.SuspendLayout()
         Me.ExaminationPanel.SuspendLayout()
         Me.ShapeTabPage.SuspendLayout()
+        Me.ShapeOptionsGroup.SuspendLayout()
         Me.ShapeDetailsGroup.SuspendLayout()
         Me.ProtectionGroup.SuspendLayout()
         Me.CodeGroup.SuspendLayout()
         Me.ProtectionTabPage.SuspendLayout()
+        Me.ProtectionOptionsGroup.SuspendLayout()
         Me.ProtectionDetailsGroup.SuspendLayout()
         Me.ProtectionPanel.SuspendLayout()
         Me.ProtectionNoteGroup.SuspendLayout()
@@ -1088,7 +1093,7 @@ Partial Class FRM_HelicalWizard
         Me.WizardTabControl.Controls.Add(Me.SecondTabPage2)
         Me.WizardTabControl.Location = New System.Drawing.Point(8, 68)
         Me.WizardTabControl.Name = "WizardTabControl"
-        Me.WizardTabControl.Size = New System.Drawing.Size(786, 2932)
+        Me.WizardTabControl.Size = New System.Drawing.Size(802, 2852)
         '
         'FirstTabPage
         '
@@ -1125,7 +1130,6 @@ Partial Class FRM_HelicalWizard
         Me.SecondTabPage2.Controls.Add(Me.HelicalPilePanel)
         Me.SecondTabPage2.Controls.Add(Me.FixedLengthPanel)
         Me.SecondTabPage2.Controls.Add(Me.ResultGroupBox)
-        Me.SecondTabPage2.Controls.Add(Me.ResultPanel)
         Me.SecondTabPage2.Controls.Add(Me.MaterialPanel)
         Me.SecondTabPage2.Controls.Add(Me.TitlePanel)
         Me.SecondTabPage2.Controls.Add(Me.SecondaryPanel2)
@@ -1139,7 +1143,7 @@ Partial Class FRM_HelicalWizard
         Me.SecondTabPage2.Controls.Add(Me.WizardTabs)
         Me.SecondTabPage2.Location = New System.Drawing.Point(4, 22)
         Me.SecondTabPage2.Name = "SecondTabPage2"
-        Me.SecondTabPage2.Size = New System.Drawing.Size(778, 2902)
+        Me.SecondTabPage2.Size = New System.Drawing.Size(794, 2822)
         Me.SecondTabPage2.AutoScroll = True
         Me.SecondTabPage2.Text = "Second 2"
         '
@@ -1384,9 +1388,10 @@ Partial Class FRM_HelicalWizard
         '
         'ResultGroupBox
         '
+        Me.ResultGroupBox.Controls.Add(Me.ResultPanel)
         Me.ResultGroupBox.Location = New System.Drawing.Point(8, 488)
         Me.ResultGroupBox.Name = "ResultGroupBox"
-        Me.ResultGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.ResultGroupBox.Size = New System.Drawing.Size(754, 96)
         Me.ResultGroupBox.Text = "Result"
         '
         'ResultPanel
@@ -1400,7 +1405,7 @@ Partial Class FRM_HelicalWizard
         Me.ResultPanel.Controls.Add(Me.CmbConcreteGrade)
         Me.ResultPanel.Controls.Add(Me.MaterialLabel1)
         Me.ResultPanel.Controls.Add(Me.MaterialLabel2)
-        Me.ResultPanel.Location = New System.Drawing.Point(8, 556)
+        Me.ResultPanel.Location = New System.Drawing.Point(8, 20)
         Me.ResultPanel.Name = "ResultPanel"
         Me.ResultPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1468,7 +1473,7 @@ Partial Class FRM_HelicalWizard
         Me.MaterialPanel.Controls.Add(Me.CmbSteelGrade)
         Me.MaterialPanel.Controls.Add(Me.MaterialLabel4)
         Me.MaterialPanel.Controls.Add(Me.TitleLabel2)
-        Me.MaterialPanel.Location = New System.Drawing.Point(8, 632)
+        Me.MaterialPanel.Location = New System.Drawing.Point(8, 592)
         Me.MaterialPanel.Name = "MaterialPanel"
         Me.MaterialPanel.Size = New System.Drawing.Size(738, 60)
         '
@@ -1511,7 +1516,7 @@ Partial Class FRM_HelicalWizard
         Me.TitlePanel.Controls.Add(Me.SecondaryLabel2)
         Me.TitlePanel.Controls.Add(Me.TertiaryLabel2)
         Me.TitlePanel.Controls.Add(Me.QuaternaryLabel2)
-        Me.TitlePanel.Location = New System.Drawing.Point(8, 700)
+        Me.TitlePanel.Location = New System.Drawing.Point(8, 660)
         Me.TitlePanel.Name = "TitlePanel"
         Me.TitlePanel.Size = New System.Drawing.Size(738, 60)
         '
@@ -1553,7 +1558,7 @@ Partial Class FRM_HelicalWizard
         Me.SecondaryPanel2.Controls.Add(Me.ValueLabel)
         Me.SecondaryPanel2.Controls.Add(Me.TxtCover)
         Me.SecondaryPanel2.Controls.Add(Me.CmbRebarSize)
-        Me.SecondaryPanel2.Location = New System.Drawing.Point(8, 768)
+        Me.SecondaryPanel2.Location = New System.Drawing.Point(8, 728)
         Me.SecondaryPanel2.Name = "SecondaryPanel2"
         Me.SecondaryPanel2.Size = New System.Drawing.Size(446, 60)
         '
@@ -1582,7 +1587,7 @@ Partial Class FRM_HelicalWizard
         Me.TertiaryPanel2.Controls.Add(Me.NoteLabel2)
         Me.TertiaryPanel2.Controls.Add(Me.DepthLabel2)
         Me.TertiaryPanel2.Controls.Add(Me.WidthLabel)
-        Me.TertiaryPanel2.Location = New System.Drawing.Point(8, 836)
+        Me.TertiaryPanel2.Location = New System.Drawing.Point(8, 796)
         Me.TertiaryPanel2.Name = "TertiaryPanel2"
         Me.TertiaryPanel2.Size = New System.Drawing.Size(592, 60)
         '
@@ -1623,7 +1628,7 @@ Partial Class FRM_HelicalWizard
         Me.WidthPanel.Controls.Add(Me.OptionCheckBox)
         Me.WidthPanel.Controls.Add(Me.DrivenHRadioButton)
         Me.WidthPanel.Controls.Add(Me.PreviewPictureBox)
-        Me.WidthPanel.Location = New System.Drawing.Point(8, 904)
+        Me.WidthPanel.Location = New System.Drawing.Point(8, 864)
         Me.WidthPanel.Name = "WidthPanel"
         Me.WidthPanel.Size = New System.Drawing.Size(738, 144)
         '
@@ -1688,7 +1693,7 @@ Partial Class FRM_HelicalWizard
         '
         'ContentPanel2
         '
-        Me.ContentPanel2.Location = New System.Drawing.Point(8, 1056)
+        Me.ContentPanel2.Location = New System.Drawing.Point(8, 1016)
         Me.ContentPanel2.Name = "ContentPanel2"
         Me.ContentPanel2.Size = New System.Drawing.Size(120, 60)
         '
@@ -1706,7 +1711,7 @@ Partial Class FRM_HelicalWizard
         Me.FooterPanel.Controls.Add(Me.CountUnitLabel)
         Me.FooterPanel.Controls.Add(Me.DrivenTRadioButton)
         Me.FooterPanel.Controls.Add(Me.SectionPictureBox)
-        Me.FooterPanel.Location = New System.Drawing.Point(8, 1124)
+        Me.FooterPanel.Location = New System.Drawing.Point(8, 1084)
         Me.FooterPanel.Name = "FooterPanel"
         Me.FooterPanel.Size = New System.Drawing.Size(738, 172)
         '
@@ -1789,7 +1794,7 @@ Partial Class FRM_HelicalWizard
         '
         'SectionPanel
         '
-        Me.SectionPanel.Location = New System.Drawing.Point(8, 1304)
+        Me.SectionPanel.Location = New System.Drawing.Point(8, 1264)
         Me.SectionPanel.Name = "SectionPanel"
         Me.SectionPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -1819,7 +1824,7 @@ Partial Class FRM_HelicalWizard
         Me.DetailPanel.Controls.Add(Me.SptButton)
         Me.DetailPanel.Controls.Add(Me.BoringsButton)
         Me.DetailPanel.Controls.Add(Me.CmbSpts)
-        Me.DetailPanel.Location = New System.Drawing.Point(8, 1372)
+        Me.DetailPanel.Location = New System.Drawing.Point(8, 1332)
         Me.DetailPanel.Name = "DetailPanel"
         Me.DetailPanel.Size = New System.Drawing.Size(738, 152)
         '
@@ -1983,7 +1988,7 @@ Partial Class FRM_HelicalWizard
         '
         'MainPanel
         '
-        Me.MainPanel.Location = New System.Drawing.Point(8, 1532)
+        Me.MainPanel.Location = New System.Drawing.Point(8, 1492)
         Me.MainPanel.Name = "MainPanel"
         Me.MainPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -1995,9 +2000,9 @@ Partial Class FRM_HelicalWizard
         Me.WizardTabs.Controls.Add(Me.ExaminationTabPage)
         Me.WizardTabs.Controls.Add(Me.ShapeTabPage)
         Me.WizardTabs.Controls.Add(Me.ProtectionTabPage)
-        Me.WizardTabs.Location = New System.Drawing.Point(8, 1600)
+        Me.WizardTabs.Location = New System.Drawing.Point(8, 1560)
         Me.WizardTabs.Name = "WizardTabs"
-        Me.WizardTabs.Size = New System.Drawing.Size(762, 1294)
+        Me.WizardTabs.Size = New System.Drawing.Size(778, 1254)
         '
         'IntroPage
         '
@@ -2153,32 +2158,32 @@ Partial Class FRM_HelicalWizard
         'CorrosionTabPage
         '
         Me.CorrosionTabPage.Controls.Add(Me.CorrosionGroup)
-        Me.CorrosionTabPage.Controls.Add(Me.PileSectionGroup)
-        Me.CorrosionTabPage.Controls.Add(Me.PileShapeGroup)
         Me.CorrosionTabPage.Location = New System.Drawing.Point(4, 22)
         Me.CorrosionTabPage.Name = "CorrosionTabPage"
-        Me.CorrosionTabPage.Size = New System.Drawing.Size(170, 212)
+        Me.CorrosionTabPage.Size = New System.Drawing.Size(202, 132)
         Me.CorrosionTabPage.AutoScroll = True
         Me.CorrosionTabPage.Text = "Corrosion"
         '
         'CorrosionGroup
         '
+        Me.CorrosionGroup.Controls.Add(Me.PileSectionGroup)
         Me.CorrosionGroup.Location = New System.Drawing.Point(8, 8)
         Me.CorrosionGroup.Name = "CorrosionGroup"
-        Me.CorrosionGroup.Size = New System.Drawing.Size(120, 60)
+        Me.CorrosionGroup.Size = New System.Drawing.Size(186, 116)
         Me.CorrosionGroup.Text = "Corrosion"
         '
         'PileSectionGroup
         '
-        Me.PileSectionGroup.Location = New System.Drawing.Point(8, 76)
+        Me.PileSectionGroup.Controls.Add(Me.PileShapeGroup)
+        Me.PileSectionGroup.Location = New System.Drawing.Point(8, 20)
         Me.PileSectionGroup.Name = "PileSectionGroup"
-        Me.PileSectionGroup.Size = New System.Drawing.Size(120, 60)
+        Me.PileSectionGroup.Size = New System.Drawing.Size(170, 88)
         Me.PileSectionGroup.Text = "Pile Section"
         '
         'PileShapeGroup
         '
         Me.PileShapeGroup.Controls.Add(Me.PileSectionComboBox)
-        Me.PileShapeGroup.Location = New System.Drawing.Point(8, 144)
+        Me.PileShapeGroup.Location = New System.Drawing.Point(8, 20)
         Me.PileShapeGroup.Name = "PileShapeGroup"
         Me.PileShapeGroup.Size = New System.Drawing.Size(154, 60)
         Me.PileShapeGroup.Text = "Pile Shape"
@@ -2315,26 +2320,26 @@ Partial Class FRM_HelicalWizard
         'ShapeTabPage
         '
         Me.ShapeTabPage.Controls.Add(Me.ShapeOptionsGroup)
-        Me.ShapeTabPage.Controls.Add(Me.ShapePanel)
         Me.ShapeTabPage.Controls.Add(Me.ShapeDetailsGroup)
         Me.ShapeTabPage.Controls.Add(Me.ProtectionGroup)
         Me.ShapeTabPage.Controls.Add(Me.CodeGroup)
         Me.ShapeTabPage.Location = New System.Drawing.Point(4, 22)
         Me.ShapeTabPage.Name = "ShapeTabPage"
-        Me.ShapeTabPage.Size = New System.Drawing.Size(754, 348)
+        Me.ShapeTabPage.Size = New System.Drawing.Size(754, 308)
         Me.ShapeTabPage.AutoScroll = True
         Me.ShapeTabPage.Text = "Shape"
         '
         'ShapeOptionsGroup
         '
+        Me.ShapeOptionsGroup.Controls.Add(Me.ShapePanel)
         Me.ShapeOptionsGroup.Location = New System.Drawing.Point(8, 8)
         Me.ShapeOptionsGroup.Name = "ShapeOptionsGroup"
-        Me.ShapeOptionsGroup.Size = New System.Drawing.Size(120, 60)
+        Me.ShapeOptionsGroup.Size = New System.Drawing.Size(136, 88)
         Me.ShapeOptionsGroup.Text = "Shape Options"
         '
         'ShapePanel
         '
-        Me.ShapePanel.Location = New System.Drawing.Point(8, 76)
+        Me.ShapePanel.Location = New System.Drawing.Point(8, 20)
         Me.ShapePanel.Name = "ShapePanel"
         Me.ShapePanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -2343,7 +2348,7 @@ Partial Class FRM_HelicalWizard
         Me.ShapeDetailsGroup.Controls.Add(Me.ShapeLabel)
         Me.ShapeDetailsGroup.Controls.Add(Me.ShapeValueLabel)
         Me.ShapeDetailsGroup.Controls.Add(Me.ShapeTextBox)
-        Me.ShapeDetailsGroup.Location = New System.Drawing.Point(8, 144)
+        Me.ShapeDetailsGroup.Location = New System.Drawing.Point(8, 104)
         Me.ShapeDetailsGroup.Name = "ShapeDetailsGroup"
         Me.ShapeDetailsGroup.Size = New System.Drawing.Size(446, 60)
         Me.ShapeDetailsGroup.Text = "Shape Details"
@@ -2372,7 +2377,7 @@ Partial Class FRM_HelicalWizard
         '
         Me.ProtectionGroup.Controls.Add(Me.ProtectTypeComboBox)
         Me.ProtectionGroup.Controls.Add(Me.ExamineCorrosionCheckBox)
-        Me.ProtectionGroup.Location = New System.Drawing.Point(8, 212)
+        Me.ProtectionGroup.Location = New System.Drawing.Point(8, 172)
         Me.ProtectionGroup.Name = "ProtectionGroup"
         Me.ProtectionGroup.Size = New System.Drawing.Size(300, 60)
         Me.ProtectionGroup.Text = "Protection"
@@ -2397,7 +2402,7 @@ Partial Class FRM_HelicalWizard
         Me.CodeGroup.Controls.Add(Me.CodeTextBox)
         Me.CodeGroup.Controls.Add(Me.CodeComboBox)
         Me.CodeGroup.Controls.Add(Me.CodeCheckBox)
-        Me.CodeGroup.Location = New System.Drawing.Point(8, 280)
+        Me.CodeGroup.Location = New System.Drawing.Point(8, 240)
         Me.CodeGroup.Name = "CodeGroup"
         Me.CodeGroup.Size = New System.Drawing.Size(738, 60)
         Me.CodeGroup.Text = "Code"
@@ -2438,7 +2443,6 @@ Partial Class FRM_HelicalWizard
         'ProtectionTabPage
         '
         Me.ProtectionTabPage.Controls.Add(Me.ProtectionOptionsGroup)
-        Me.ProtectionTabPage.Controls.Add(Me.ProtectionDetailsGroup)
         Me.ProtectionTabPage.Controls.Add(Me.ProtectionPanel)
         Me.ProtectionTabPage.Controls.Add(Me.ProtectionNoteGroup)
         Me.ProtectionTabPage.Controls.Add(Me.DetailsPanel)
@@ -2455,15 +2459,16 @@ Partial Class FRM_HelicalWizard
         Me.ProtectionTabPage.Controls.Add(Me.OptionsGroup)
         Me.ProtectionTabPage.Location = New System.Drawing.Point(4, 22)
         Me.ProtectionTabPage.Name = "ProtectionTabPage"
-        Me.ProtectionTabPage.Size = New System.Drawing.Size(754, 1264)
+        Me.ProtectionTabPage.Size = New System.Drawing.Size(770, 1224)
         Me.ProtectionTabPage.AutoScroll = True
         Me.ProtectionTabPage.Text = "Protection"
         '
         'ProtectionOptionsGroup
         '
+        Me.ProtectionOptionsGroup.Controls.Add(Me.ProtectionDetailsGroup)
         Me.ProtectionOptionsGroup.Location = New System.Drawing.Point(8, 8)
         Me.ProtectionOptionsGroup.Name = "ProtectionOptionsGroup"
-        Me.ProtectionOptionsGroup.Size = New System.Drawing.Size(120, 60)
+        Me.ProtectionOptionsGroup.Size = New System.Drawing.Size(754, 88)
         Me.ProtectionOptionsGroup.Text = "Protection Options"
         '
         'ProtectionDetailsGroup
@@ -2473,7 +2478,7 @@ Partial Class FRM_HelicalWizard
         Me.ProtectionDetailsGroup.Controls.Add(Me.ProtectionLabel)
         Me.ProtectionDetailsGroup.Controls.Add(Me.ProtectionValueTextBox)
         Me.ProtectionDetailsGroup.Controls.Add(Me.ProtectionValueLabel)
-        Me.ProtectionDetailsGroup.Location = New System.Drawing.Point(8, 76)
+        Me.ProtectionDetailsGroup.Location = New System.Drawing.Point(8, 20)
         Me.ProtectionDetailsGroup.Name = "ProtectionDetailsGroup"
         Me.ProtectionDetailsGroup.Size = New System.Drawing.Size(738, 60)
         Me.ProtectionDetailsGroup.Text = "Protection Details"
@@ -2514,7 +2519,7 @@ Partial Class FRM_HelicalWizard
         '
         Me.ProtectionPanel.Controls.Add(Me.ProtectionNoteTextBox)
         Me.ProtectionPanel.Controls.Add(Me.ProtectionNoteLabel)
-        Me.ProtectionPanel.Location = New System.Drawing.Point(8, 144)
+        Me.ProtectionPanel.Location = New System.Drawing.Point(8, 104)
         Me.ProtectionPanel.Name = "ProtectionPanel"
         Me.ProtectionPanel.Size = New System.Drawing.Size(300, 60)
         '
@@ -2549,7 +2554,7 @@ Partial Class FRM_HelicalWizard
         Me.ProtectionNoteGroup.Controls.Add(Me.DepthLabel3)
         Me.ProtectionNoteGroup.Controls.Add(Me.DiameterLabel2)
         Me.ProtectionNoteGroup.Controls.Add(Me.PipeMaterialCombo)
-        Me.ProtectionNoteGroup.Location = New System.Drawing.Point(8, 212)
+        Me.ProtectionNoteGroup.Location = New System.Drawing.Point(8, 172)
         Me.ProtectionNoteGroup.Name = "ProtectionNoteGroup"
         Me.ProtectionNoteGroup.Size = New System.Drawing.Size(738, 136)
         Me.ProtectionNoteGroup.Text = "Protection Note"
@@ -2673,7 +2678,7 @@ Partial Class FRM_HelicalWizard
         Me.DetailsPanel.Controls.Add(Me.DetailsExtraBox)
         Me.DetailsPanel.Controls.Add(Me.DetailsExtraLabel)
         Me.DetailsPanel.Controls.Add(Me.ChkIsDd)
-        Me.DetailsPanel.Location = New System.Drawing.Point(8, 356)
+        Me.DetailsPanel.Location = New System.Drawing.Point(8, 316)
         Me.DetailsPanel.Name = "DetailsPanel"
         Me.DetailsPanel.Size = New System.Drawing.Size(738, 96)
         '
@@ -2750,7 +2755,7 @@ Partial Class FRM_HelicalWizard
         '
         'DrilledPanel
         '
-        Me.DrilledPanel.Location = New System.Drawing.Point(8, 460)
+        Me.DrilledPanel.Location = New System.Drawing.Point(8, 420)
         Me.DrilledPanel.Name = "DrilledPanel"
         Me.DrilledPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -2761,7 +2766,7 @@ Partial Class FRM_HelicalWizard
         Me.DispersionPanel.Controls.Add(Me.LayerLabel)
         Me.DispersionPanel.Controls.Add(Me.LayerUnitLabel)
         Me.DispersionPanel.Controls.Add(Me.FirstButton)
-        Me.DispersionPanel.Location = New System.Drawing.Point(8, 528)
+        Me.DispersionPanel.Location = New System.Drawing.Point(8, 488)
         Me.DispersionPanel.Name = "DispersionPanel"
         Me.DispersionPanel.Size = New System.Drawing.Size(738, 60)
         '
@@ -2803,7 +2808,7 @@ Partial Class FRM_HelicalWizard
         '
         Me.LimitPanel.Controls.Add(Me.SecondButton)
         Me.LimitPanel.Controls.Add(Me.ThirdButton)
-        Me.LimitPanel.Location = New System.Drawing.Point(8, 596)
+        Me.LimitPanel.Location = New System.Drawing.Point(8, 556)
         Me.LimitPanel.Name = "LimitPanel"
         Me.LimitPanel.Size = New System.Drawing.Size(300, 60)
         '
@@ -2825,7 +2830,7 @@ Partial Class FRM_HelicalWizard
         '
         Me.ButtonPanel.Controls.Add(Me.TitleLabel3)
         Me.ButtonPanel.Controls.Add(Me.CmbSecond)
-        Me.ButtonPanel.Location = New System.Drawing.Point(8, 664)
+        Me.ButtonPanel.Location = New System.Drawing.Point(8, 624)
         Me.ButtonPanel.Name = "ButtonPanel"
         Me.ButtonPanel.Size = New System.Drawing.Size(300, 60)
         '
@@ -2846,7 +2851,7 @@ Partial Class FRM_HelicalWizard
         '
         Me.MainPanel3.Controls.Add(Me.MainTextBox)
         Me.MainPanel3.Controls.Add(Me.CmbBm)
-        Me.MainPanel3.Location = New System.Drawing.Point(8, 732)
+        Me.MainPanel3.Location = New System.Drawing.Point(8, 692)
         Me.MainPanel3.Name = "MainPanel3"
         Me.MainPanel3.Size = New System.Drawing.Size(300, 60)
         '
@@ -2864,7 +2869,7 @@ Partial Class FRM_HelicalWizard
         '
         'LeftPanel
         '
-        Me.LeftPanel.Location = New System.Drawing.Point(8, 800)
+        Me.LeftPanel.Location = New System.Drawing.Point(8, 760)
         Me.LeftPanel.Name = "LeftPanel"
         Me.LeftPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -2872,7 +2877,7 @@ Partial Class FRM_HelicalWizard
         '
         Me.RightPanel.Controls.Add(Me.RightLabel)
         Me.RightPanel.Controls.Add(Me.CmbRiskBased)
-        Me.RightPanel.Location = New System.Drawing.Point(8, 868)
+        Me.RightPanel.Location = New System.Drawing.Point(8, 828)
         Me.RightPanel.Name = "RightPanel"
         Me.RightPanel.Size = New System.Drawing.Size(300, 60)
         '
@@ -2894,7 +2899,7 @@ Partial Class FRM_HelicalWizard
         Me.PanelLimitTension.Controls.Add(Me.RiskLabel)
         Me.PanelLimitTension.Controls.Add(Me.RiskTextBox)
         Me.PanelLimitTension.Controls.Add(Me.ChkLimitTension)
-        Me.PanelLimitTension.Location = New System.Drawing.Point(8, 936)
+        Me.PanelLimitTension.Location = New System.Drawing.Point(8, 896)
         Me.PanelLimitTension.Name = "PanelLimitTension"
         Me.PanelLimitTension.Size = New System.Drawing.Size(446, 60)
         '
@@ -2926,7 +2931,7 @@ Partial Class FRM_HelicalWizard
         Me.PanelTexasCone.Controls.Add(Me.IdealLabel)
         Me.PanelTexasCone.Controls.Add(Me.ImportPipeButton)
         Me.PanelTexasCone.Controls.Add(Me.EditDcpButton)
-        Me.PanelTexasCone.Location = New System.Drawing.Point(8, 1004)
+        Me.PanelTexasCone.Location = New System.Drawing.Point(8, 964)
         Me.PanelTexasCone.Name = "PanelTexasCone"
         Me.PanelTexasCone.Size = New System.Drawing.Size(738, 68)
         '
@@ -2976,7 +2981,7 @@ Partial Class FRM_HelicalWizard
         Me.EditPanel.Controls.Add(Me.EditLabel)
         Me.EditPanel.Controls.Add(Me.EditUnitLabel)
         Me.EditPanel.Controls.Add(Me.EditCheck)
-        Me.EditPanel.Location = New System.Drawing.Point(8, 1080)
+        Me.EditPanel.Location = New System.Drawing.Point(8, 1040)
         Me.EditPanel.Name = "EditPanel"
         Me.EditPanel.Size = New System.Drawing.Size(592, 60)
         '
@@ -3020,7 +3025,7 @@ Partial Class FRM_HelicalWizard
         Me.OptionsGroup.Controls.Add(Me.GeneralInfoApBox)
         Me.OptionsGroup.Controls.Add(Me.InfoLabelFour)
         Me.OptionsGroup.Controls.Add(Me.TorqueProfilesButton)
-        Me.OptionsGroup.Location = New System.Drawing.Point(8, 1148)
+        Me.OptionsGroup.Location = New System.Drawing.Point(8, 1108)
         Me.OptionsGroup.Name = "OptionsGroup"
         Me.OptionsGroup.Size = New System.Drawing.Size(738, 108)
         Me.OptionsGroup.Text = "Options"
@@ -3140,7 +3145,7 @@ Partial Class FRM_HelicalWizard
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.AutoScroll = True
-        Me.ClientSize = New System.Drawing.Size(818, 700)
+        Me.ClientSize = New System.Drawing.Size(834, 700)
         Me.Controls.Add(Me.HeaderLabel)
         Me.Controls.Add(Me.EstimatePyCheckBox)
         Me.Controls.Add(Me.CaptionLabel)
@@ -3162,15 +3167,19 @@ Partial Class FRM_HelicalWizard
         Me.ProtectionNoteGroup.ResumeLayout(False)
         Me.ProtectionPanel.ResumeLayout(False)
         Me.ProtectionDetailsGroup.ResumeLayout(False)
+        Me.ProtectionOptionsGroup.ResumeLayout(False)
         Me.ProtectionTabPage.ResumeLayout(False)
         Me.CodeGroup.ResumeLayout(False)
         Me.ProtectionGroup.ResumeLayout(False)
         Me.ShapeDetailsGroup.ResumeLayout(False)
+        Me.ShapeOptionsGroup.ResumeLayout(False)
         Me.ShapeTabPage.ResumeLayout(False)
         Me.ExaminationPanel.ResumeLayout(False)
         Me.ExaminationGroup.ResumeLayout(False)
         Me.ExaminationTabPage.ResumeLayout(False)
         Me.PileShapeGroup.ResumeLayout(False)
+        Me.PileSectionGroup.ResumeLayout(False)
+        Me.CorrosionGroup.ResumeLayout(False)
         Me.CorrosionTabPage.ResumeLayout(False)
         Me.PipeDiagramPanel.ResumeLayout(False)
         Me.PipeSettingsPanel.ResumeLayout(False)
@@ -3186,6 +3195,7 @@ Partial Class FRM_HelicalWizard
         Me.TitlePanel.ResumeLayout(False)
         Me.MaterialPanel.ResumeLayout(False)
         Me.ResultPanel.ResumeLayout(False)
+        Me.ResultGroupBox.ResumeLayout(False)
         Me.FixedLengthPanel.ResumeLayout(False)
         Me.HelicalPilePanel.ResumeLayout(False)
         Me.HelicalTypeGroupBox.ResumeLayout(False)

@@ -338,6 +338,20 @@ Partial Class FRM_ModSupport
         Me.BTN_SupportType = New System.Windows.Forms.Button()
         Me.MainTabs2.SuspendLayout()
         Me.PrestressTab.SuspendLayout()
+        Me.SectionGroup01.SuspendLayout()
+        Me.FirstOffsetGroup.SuspendLayout()
+        Me.SecondOffsetGroup.SuspendLayout()
+        Me.SectionGroup04.SuspendLayout()
+        Me.SectionGroup05.SuspendLayout()
+        Me.ActiveGroupBox.SuspendLayout()
+        Me.SectionGroup07.SuspendLayout()
+        Me.SectionGroup08.SuspendLayout()
+        Me.SectionGroup09.SuspendLayout()
+        Me.PositionGroupBox.SuspendLayout()
+        Me.SectionGroup11.SuspendLayout()
+        Me.SectionGroup12.SuspendLayout()
+        Me.SectionGroup13.SuspendLayout()
+        Me.SectionGroup14.SuspendLayout()
         Me.SectionGroup15.SuspendLayout()
         Me.DetailTab.SuspendLayout()
         Me.MainTabs.SuspendLayout()
@@ -350,12 +364,15 @@ Partial Class FRM_ModSupport
         Me.DetailPanel.SuspendLayout()
         Me.HeelBlockPanel.SuspendLayout()
         Me.ResultGroupBox.SuspendLayout()
+        Me.PyGroupBox.SuspendLayout()
         Me.PyPanel.SuspendLayout()
         Me.SpringGroup.SuspendLayout()
         Me.AdjustGroupBox.SuspendLayout()
         Me.AdjustPanel.SuspendLayout()
         Me.StiffnessPanel.SuspendLayout()
+        Me.ExtraGroupBox.SuspendLayout()
         Me.ExtraPanel.SuspendLayout()
+        Me.BaseSlabGroup.SuspendLayout()
         Me.BaseReactionPanel.SuspendLayout()
         Me.PileTypePanel.SuspendLayout()
         Me.ConnectionPanel.SuspendLayout()
@@ -387,7 +404,7 @@ Partial Class FRM_ModSupport
         Me.MainTabs2.Controls.Add(Me.DetailTab)
         Me.MainTabs2.Location = New System.Drawing.Point(8, 76)
         Me.MainTabs2.Name = "MainTabs2"
-        Me.MainTabs2.Size = New System.Drawing.Size(786, 3296)
+        Me.MainTabs2.Size = New System.Drawing.Size(986, 3176)
         '
         'GeneralTab
         '
@@ -523,23 +540,9 @@ Partial Class FRM_ModSupport
         Me.PrestressTab.Controls.Add(Me.FieldLabel51)
         Me.PrestressTab.Controls.Add(Me.FieldLabel52)
         Me.PrestressTab.Controls.Add(Me.SectionGroup01)
-        Me.PrestressTab.Controls.Add(Me.FirstOffsetGroup)
-        Me.PrestressTab.Controls.Add(Me.SecondOffsetGroup)
-        Me.PrestressTab.Controls.Add(Me.SectionGroup04)
-        Me.PrestressTab.Controls.Add(Me.SectionGroup05)
-        Me.PrestressTab.Controls.Add(Me.ActiveGroupBox)
-        Me.PrestressTab.Controls.Add(Me.SectionGroup07)
-        Me.PrestressTab.Controls.Add(Me.SectionGroup08)
-        Me.PrestressTab.Controls.Add(Me.SectionGroup09)
-        Me.PrestressTab.Controls.Add(Me.PositionGroupBox)
-        Me.PrestressTab.Controls.Add(Me.SectionGroup11)
-        Me.PrestressTab.Controls.Add(Me.SectionGroup12)
-        Me.PrestressTab.Controls.Add(Me.SectionGroup13)
-        Me.PrestressTab.Controls.Add(Me.SectionGroup14)
-        Me.PrestressTab.Controls.Add(Me.SectionGroup15)
         Me.PrestressTab.Location = New System.Drawing.Point(4, 22)
         Me.PrestressTab.Name = "PrestressTab"
-        Me.PrestressTab.Size = New System.Drawing.Size(754, 1668)
+        Me.PrestressTab.Size = New System.Drawing.Size(978, 1108)
         Me.PrestressTab.AutoScroll = True
         Me.PrestressTab.Text = "Prestress"
         '
@@ -1238,100 +1241,114 @@ Partial Class FRM_ModSupport
         '
         'SectionGroup01
         '
+        Me.SectionGroup01.Controls.Add(Me.FirstOffsetGroup)
         Me.SectionGroup01.Location = New System.Drawing.Point(8, 628)
         Me.SectionGroup01.Name = "SectionGroup01"
-        Me.SectionGroup01.Size = New System.Drawing.Size(120, 60)
+        Me.SectionGroup01.Size = New System.Drawing.Size(962, 472)
         Me.SectionGroup01.Text = "Section 01"
         '
         'FirstOffsetGroup
         '
-        Me.FirstOffsetGroup.Location = New System.Drawing.Point(8, 696)
+        Me.FirstOffsetGroup.Controls.Add(Me.SecondOffsetGroup)
+        Me.FirstOffsetGroup.Location = New System.Drawing.Point(8, 20)
         Me.FirstOffsetGroup.Name = "FirstOffsetGroup"
-        Me.FirstOffsetGroup.Size = New System.Drawing.Size(120, 60)
+        Me.FirstOffsetGroup.Size = New System.Drawing.Size(946, 444)
         Me.FirstOffsetGroup.Text = "First Offset"
         '
         'SecondOffsetGroup
         '
-        Me.SecondOffsetGroup.Location = New System.Drawing.Point(8, 764)
+        Me.SecondOffsetGroup.Controls.Add(Me.SectionGroup04)
+        Me.SecondOffsetGroup.Location = New System.Drawing.Point(8, 20)
         Me.SecondOffsetGroup.Name = "SecondOffsetGroup"
-        Me.SecondOffsetGroup.Size = New System.Drawing.Size(120, 60)
+        Me.SecondOffsetGroup.Size = New System.Drawing.Size(930, 416)
         Me.SecondOffsetGroup.Text = "Second Offset"
         '
         'SectionGroup04
         '
-        Me.SectionGroup04.Location = New System.Drawing.Point(8, 832)
+        Me.SectionGroup04.Controls.Add(Me.SectionGroup05)
+        Me.SectionGroup04.Location = New System.Drawing.Point(8, 20)
         Me.SectionGroup04.Name = "SectionGroup04"
-        Me.SectionGroup04.Size = New System.Drawing.Size(120, 60)
+        Me.SectionGroup04.Size = New System.Drawing.Size(914, 388)
         Me.SectionGroup04.Text = "Section 04"
         '
         'SectionGroup05
         '
-        Me.SectionGroup05.Location = New System.Drawing.Point(8, 900)
+        Me.SectionGroup05.Controls.Add(Me.ActiveGroupBox)
+        Me.SectionGroup05.Location = New System.Drawing.Point(8, 20)
         Me.SectionGroup05.Name = "SectionGroup05"
-        Me.SectionGroup05.Size = New System.Drawing.Size(120, 60)
+        Me.SectionGroup05.Size = New System.Drawing.Size(898, 360)
         Me.SectionGroup05.Text = "Section 05"
         '
         'ActiveGroupBox
         '
-        Me.ActiveGroupBox.Location = New System.Drawing.Point(8, 968)
+        Me.ActiveGroupBox.Controls.Add(Me.SectionGroup07)
+        Me.ActiveGroupBox.Location = New System.Drawing.Point(8, 20)
         Me.ActiveGroupBox.Name = "ActiveGroupBox"
-        Me.ActiveGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.ActiveGroupBox.Size = New System.Drawing.Size(882, 332)
         Me.ActiveGroupBox.Text = "Active"
         '
         'SectionGroup07
         '
-        Me.SectionGroup07.Location = New System.Drawing.Point(8, 1036)
+        Me.SectionGroup07.Controls.Add(Me.SectionGroup08)
+        Me.SectionGroup07.Location = New System.Drawing.Point(8, 20)
         Me.SectionGroup07.Name = "SectionGroup07"
-        Me.SectionGroup07.Size = New System.Drawing.Size(120, 60)
+        Me.SectionGroup07.Size = New System.Drawing.Size(866, 304)
         Me.SectionGroup07.Text = "Section 07"
         '
         'SectionGroup08
         '
-        Me.SectionGroup08.Location = New System.Drawing.Point(8, 1104)
+        Me.SectionGroup08.Controls.Add(Me.SectionGroup09)
+        Me.SectionGroup08.Location = New System.Drawing.Point(8, 20)
         Me.SectionGroup08.Name = "SectionGroup08"
-        Me.SectionGroup08.Size = New System.Drawing.Size(120, 60)
+        Me.SectionGroup08.Size = New System.Drawing.Size(850, 276)
         Me.SectionGroup08.Text = "Section 08"
         '
         'SectionGroup09
         '
-        Me.SectionGroup09.Location = New System.Drawing.Point(8, 1172)
+        Me.SectionGroup09.Controls.Add(Me.PositionGroupBox)
+        Me.SectionGroup09.Location = New System.Drawing.Point(8, 20)
         Me.SectionGroup09.Name = "SectionGroup09"
-        Me.SectionGroup09.Size = New System.Drawing.Size(120, 60)
+        Me.SectionGroup09.Size = New System.Drawing.Size(834, 248)
         Me.SectionGroup09.Text = "Section 09"
         '
         'PositionGroupBox
         '
-        Me.PositionGroupBox.Location = New System.Drawing.Point(8, 1240)
+        Me.PositionGroupBox.Controls.Add(Me.SectionGroup11)
+        Me.PositionGroupBox.Location = New System.Drawing.Point(8, 20)
         Me.PositionGroupBox.Name = "PositionGroupBox"
-        Me.PositionGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.PositionGroupBox.Size = New System.Drawing.Size(818, 220)
         Me.PositionGroupBox.Text = "Position"
         '
         'SectionGroup11
         '
-        Me.SectionGroup11.Location = New System.Drawing.Point(8, 1308)
+        Me.SectionGroup11.Controls.Add(Me.SectionGroup12)
+        Me.SectionGroup11.Location = New System.Drawing.Point(8, 20)
         Me.SectionGroup11.Name = "SectionGroup11"
-        Me.SectionGroup11.Size = New System.Drawing.Size(120, 60)
+        Me.SectionGroup11.Size = New System.Drawing.Size(802, 192)
         Me.SectionGroup11.Text = "Section 11"
         '
         'SectionGroup12
         '
-        Me.SectionGroup12.Location = New System.Drawing.Point(8, 1376)
+        Me.SectionGroup12.Controls.Add(Me.SectionGroup13)
+        Me.SectionGroup12.Location = New System.Drawing.Point(8, 20)
         Me.SectionGroup12.Name = "SectionGroup12"
-        Me.SectionGroup12.Size = New System.Drawing.Size(120, 60)
+        Me.SectionGroup12.Size = New System.Drawing.Size(786, 164)
         Me.SectionGroup12.Text = "Section 12"
         '
         'SectionGroup13
         '
-        Me.SectionGroup13.Location = New System.Drawing.Point(8, 1444)
+        Me.SectionGroup13.Controls.Add(Me.SectionGroup14)
+        Me.SectionGroup13.Location = New System.Drawing.Point(8, 20)
         Me.SectionGroup13.Name = "SectionGroup13"
-        Me.SectionGroup13.Size = New System.Drawing.Size(120, 60)
+        Me.SectionGroup13.Size = New System.Drawing.Size(770, 136)
         Me.SectionGroup13.Text = "Section 13"
         '
         'SectionGroup14
         '
-        Me.SectionGroup14.Location = New System.Drawing.Point(8, 1512)
+        Me.SectionGroup14.Controls.Add(Me.SectionGroup15)
+        Me.SectionGroup14.Location = New System.Drawing.Point(8, 20)
         Me.SectionGroup14.Name = "SectionGroup14"
-        Me.SectionGroup14.Size = New System.Drawing.Size(120, 60)
+        Me.SectionGroup14.Size = New System.Drawing.Size(754, 108)
         Me.SectionGroup14.Text = "Section 14"
         '
         'SectionGroup15
@@ -1345,7 +1362,7 @@ Partial Class FRM_ModSupport
         Me.SectionGroup15.Controls.Add(Me.DetailLabel04)
         Me.SectionGroup15.Controls.Add(Me.DetailLabel05)
         Me.SectionGroup15.Controls.Add(Me.DetailLabel06)
-        Me.SectionGroup15.Location = New System.Drawing.Point(8, 1580)
+        Me.SectionGroup15.Location = New System.Drawing.Point(8, 20)
         Me.SectionGroup15.Name = "SectionGroup15"
         Me.SectionGroup15.Size = New System.Drawing.Size(738, 80)
         Me.SectionGroup15.Text = "Section 15"
@@ -1422,7 +1439,7 @@ Partial Class FRM_ModSupport
         Me.DetailTab.Controls.Add(Me.MainTabs)
         Me.DetailTab.Location = New System.Drawing.Point(4, 22)
         Me.DetailTab.Name = "DetailTab"
-        Me.DetailTab.Size = New System.Drawing.Size(778, 3266)
+        Me.DetailTab.Size = New System.Drawing.Size(778, 3146)
         Me.DetailTab.AutoScroll = True
         Me.DetailTab.Text = "Detail"
         '
@@ -1509,7 +1526,7 @@ Partial Class FRM_ModSupport
         Me.MainTabs.Controls.Add(Me.SecondTab)
         Me.MainTabs.Location = New System.Drawing.Point(8, 372)
         Me.MainTabs.Name = "MainTabs"
-        Me.MainTabs.Size = New System.Drawing.Size(762, 2886)
+        Me.MainTabs.Size = New System.Drawing.Size(762, 2766)
         '
         'FirstTab
         '
@@ -1562,7 +1579,6 @@ Partial Class FRM_ModSupport
         Me.SecondTab.Controls.Add(Me.FooterPanel)
         Me.SecondTab.Controls.Add(Me.ResultGroupBox)
         Me.SecondTab.Controls.Add(Me.PyGroupBox)
-        Me.SecondTab.Controls.Add(Me.PyPanel)
         Me.SecondTab.Controls.Add(Me.PyDetailPanel)
         Me.SecondTab.Controls.Add(Me.SpringGroup)
         Me.SecondTab.Controls.Add(Me.AdjustGroupBox)
@@ -1571,9 +1587,7 @@ Partial Class FRM_ModSupport
         Me.SecondTab.Controls.Add(Me.ElementPanel)
         Me.SecondTab.Controls.Add(Me.StiffnessPanel)
         Me.SecondTab.Controls.Add(Me.ExtraGroupBox)
-        Me.SecondTab.Controls.Add(Me.ExtraPanel)
         Me.SecondTab.Controls.Add(Me.BaseSlabGroup)
-        Me.SecondTab.Controls.Add(Me.BaseReactionPanel)
         Me.SecondTab.Controls.Add(Me.BaseReactionPanel2)
         Me.SecondTab.Controls.Add(Me.PileTypePanel)
         Me.SecondTab.Controls.Add(Me.ConnectionPanel)
@@ -1585,7 +1599,7 @@ Partial Class FRM_ModSupport
         Me.SecondTab.Controls.Add(Me.NoteGroup)
         Me.SecondTab.Location = New System.Drawing.Point(4, 22)
         Me.SecondTab.Name = "SecondTab"
-        Me.SecondTab.Size = New System.Drawing.Size(754, 2856)
+        Me.SecondTab.Size = New System.Drawing.Size(754, 2736)
         Me.SecondTab.AutoScroll = True
         '
         'DetailLabel18
@@ -2198,15 +2212,16 @@ Partial Class FRM_ModSupport
         '
         'PyGroupBox
         '
+        Me.PyGroupBox.Controls.Add(Me.PyPanel)
         Me.PyGroupBox.Location = New System.Drawing.Point(8, 1284)
         Me.PyGroupBox.Name = "PyGroupBox"
-        Me.PyGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.PyGroupBox.Size = New System.Drawing.Size(170, 88)
         Me.PyGroupBox.Text = "Py"
         '
         'PyPanel
         '
         Me.PyPanel.Controls.Add(Me.ActiveLabel)
-        Me.PyPanel.Location = New System.Drawing.Point(8, 1352)
+        Me.PyPanel.Location = New System.Drawing.Point(8, 20)
         Me.PyPanel.Name = "PyPanel"
         Me.PyPanel.Size = New System.Drawing.Size(154, 60)
         '
@@ -2219,7 +2234,7 @@ Partial Class FRM_ModSupport
         '
         'PyDetailPanel
         '
-        Me.PyDetailPanel.Location = New System.Drawing.Point(8, 1420)
+        Me.PyDetailPanel.Location = New System.Drawing.Point(8, 1380)
         Me.PyDetailPanel.Name = "PyDetailPanel"
         Me.PyDetailPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -2231,7 +2246,7 @@ Partial Class FRM_ModSupport
         Me.SpringGroup.Controls.Add(Me.StiffnessTextBox)
         Me.SpringGroup.Controls.Add(Me.StiffnessNoteLabel)
         Me.SpringGroup.Controls.Add(Me.StiffnessNoteTextBox)
-        Me.SpringGroup.Location = New System.Drawing.Point(8, 1488)
+        Me.SpringGroup.Location = New System.Drawing.Point(8, 1448)
         Me.SpringGroup.Name = "SpringGroup"
         Me.SpringGroup.Size = New System.Drawing.Size(738, 80)
         Me.SpringGroup.Text = "Spring"
@@ -2282,7 +2297,7 @@ Partial Class FRM_ModSupport
         Me.AdjustGroupBox.Controls.Add(Me.AdjustUnitLabel)
         Me.AdjustGroupBox.Controls.Add(Me.AdjustNoteLabel)
         Me.AdjustGroupBox.Controls.Add(Me.AdjustNoteTextBox)
-        Me.AdjustGroupBox.Location = New System.Drawing.Point(8, 1576)
+        Me.AdjustGroupBox.Location = New System.Drawing.Point(8, 1536)
         Me.AdjustGroupBox.Name = "AdjustGroupBox"
         Me.AdjustGroupBox.Size = New System.Drawing.Size(738, 80)
         Me.AdjustGroupBox.Text = "Adjust"
@@ -2330,7 +2345,7 @@ Partial Class FRM_ModSupport
         '
         Me.AdjustPanel.Controls.Add(Me.AdjustInfoLabel)
         Me.AdjustPanel.Controls.Add(Me.AdjustStiffnessCheck)
-        Me.AdjustPanel.Location = New System.Drawing.Point(8, 1664)
+        Me.AdjustPanel.Location = New System.Drawing.Point(8, 1624)
         Me.AdjustPanel.Name = "AdjustPanel"
         Me.AdjustPanel.Size = New System.Drawing.Size(300, 60)
         '
@@ -2350,13 +2365,13 @@ Partial Class FRM_ModSupport
         '
         'SpringPanel
         '
-        Me.SpringPanel.Location = New System.Drawing.Point(8, 1732)
+        Me.SpringPanel.Location = New System.Drawing.Point(8, 1692)
         Me.SpringPanel.Name = "SpringPanel"
         Me.SpringPanel.Size = New System.Drawing.Size(120, 60)
         '
         'ElementPanel
         '
-        Me.ElementPanel.Location = New System.Drawing.Point(8, 1800)
+        Me.ElementPanel.Location = New System.Drawing.Point(8, 1760)
         Me.ElementPanel.Name = "ElementPanel"
         Me.ElementPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -2365,7 +2380,7 @@ Partial Class FRM_ModSupport
         Me.StiffnessPanel.Controls.Add(Me.UpperLabel)
         Me.StiffnessPanel.Controls.Add(Me.MiddleLabel)
         Me.StiffnessPanel.Controls.Add(Me.MiddleTextBox)
-        Me.StiffnessPanel.Location = New System.Drawing.Point(8, 1868)
+        Me.StiffnessPanel.Location = New System.Drawing.Point(8, 1828)
         Me.StiffnessPanel.Name = "StiffnessPanel"
         Me.StiffnessPanel.Size = New System.Drawing.Size(446, 60)
         '
@@ -2391,9 +2406,10 @@ Partial Class FRM_ModSupport
         '
         'ExtraGroupBox
         '
-        Me.ExtraGroupBox.Location = New System.Drawing.Point(8, 1936)
+        Me.ExtraGroupBox.Controls.Add(Me.ExtraPanel)
+        Me.ExtraGroupBox.Location = New System.Drawing.Point(8, 1896)
         Me.ExtraGroupBox.Name = "ExtraGroupBox"
-        Me.ExtraGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.ExtraGroupBox.Size = New System.Drawing.Size(608, 88)
         Me.ExtraGroupBox.Text = "Extra"
         '
         'ExtraPanel
@@ -2402,7 +2418,7 @@ Partial Class FRM_ModSupport
         Me.ExtraPanel.Controls.Add(Me.ExtraLabel)
         Me.ExtraPanel.Controls.Add(Me.ShareLoadCheck)
         Me.ExtraPanel.Controls.Add(Me.SectionTypeCombo)
-        Me.ExtraPanel.Location = New System.Drawing.Point(8, 2004)
+        Me.ExtraPanel.Location = New System.Drawing.Point(8, 20)
         Me.ExtraPanel.Name = "ExtraPanel"
         Me.ExtraPanel.Size = New System.Drawing.Size(592, 60)
         '
@@ -2434,9 +2450,10 @@ Partial Class FRM_ModSupport
         '
         'BaseSlabGroup
         '
-        Me.BaseSlabGroup.Location = New System.Drawing.Point(8, 2072)
+        Me.BaseSlabGroup.Controls.Add(Me.BaseReactionPanel)
+        Me.BaseSlabGroup.Location = New System.Drawing.Point(8, 1992)
         Me.BaseSlabGroup.Name = "BaseSlabGroup"
-        Me.BaseSlabGroup.Size = New System.Drawing.Size(120, 60)
+        Me.BaseSlabGroup.Size = New System.Drawing.Size(608, 88)
         Me.BaseSlabGroup.Text = "Base Slab"
         '
         'BaseReactionPanel
@@ -2445,7 +2462,7 @@ Partial Class FRM_ModSupport
         Me.BaseReactionPanel.Controls.Add(Me.NameLabel)
         Me.BaseReactionPanel.Controls.Add(Me.ProjectInfoLabel)
         Me.BaseReactionPanel.Controls.Add(Me.BaseReactionCombo)
-        Me.BaseReactionPanel.Location = New System.Drawing.Point(8, 2140)
+        Me.BaseReactionPanel.Location = New System.Drawing.Point(8, 20)
         Me.BaseReactionPanel.Name = "BaseReactionPanel"
         Me.BaseReactionPanel.Size = New System.Drawing.Size(592, 60)
         '
@@ -2476,7 +2493,7 @@ Partial Class FRM_ModSupport
         '
         'BaseReactionPanel2
         '
-        Me.BaseReactionPanel2.Location = New System.Drawing.Point(8, 2208)
+        Me.BaseReactionPanel2.Location = New System.Drawing.Point(8, 2088)
         Me.BaseReactionPanel2.Name = "BaseReactionPanel2"
         Me.BaseReactionPanel2.Size = New System.Drawing.Size(120, 60)
         '
@@ -2489,7 +2506,7 @@ Partial Class FRM_ModSupport
         Me.PileTypePanel.Controls.Add(Me.PileTypeLabel)
         Me.PileTypePanel.Controls.Add(Me.PileCheckBox)
         Me.PileTypePanel.Controls.Add(Me.PileOptionCheckBox)
-        Me.PileTypePanel.Location = New System.Drawing.Point(8, 2276)
+        Me.PileTypePanel.Location = New System.Drawing.Point(8, 2156)
         Me.PileTypePanel.Name = "PileTypePanel"
         Me.PileTypePanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -2545,7 +2562,7 @@ Partial Class FRM_ModSupport
         Me.ConnectionPanel.Controls.Add(Me.PileOptionLabel)
         Me.ConnectionPanel.Controls.Add(Me.PileTextBox)
         Me.ConnectionPanel.Controls.Add(Me.PileValueLabel)
-        Me.ConnectionPanel.Location = New System.Drawing.Point(8, 2352)
+        Me.ConnectionPanel.Location = New System.Drawing.Point(8, 2232)
         Me.ConnectionPanel.Name = "ConnectionPanel"
         Me.ConnectionPanel.Size = New System.Drawing.Size(446, 60)
         '
@@ -2573,7 +2590,7 @@ Partial Class FRM_ModSupport
         Me.ValuePanel.Controls.Add(Me.ValueLabel)
         Me.ValuePanel.Controls.Add(Me.UnitLabel)
         Me.ValuePanel.Controls.Add(Me.NoteLabel)
-        Me.ValuePanel.Location = New System.Drawing.Point(8, 2420)
+        Me.ValuePanel.Location = New System.Drawing.Point(8, 2300)
         Me.ValuePanel.Name = "ValuePanel"
         Me.ValuePanel.Size = New System.Drawing.Size(446, 60)
         '
@@ -2607,7 +2624,7 @@ Partial Class FRM_ModSupport
         Me.FooterPanel2.Controls.Add(Me.FooterPrefixLabel)
         Me.FooterPanel2.Controls.Add(Me.FooterSuffixLabel)
         Me.FooterPanel2.Controls.Add(Me.SuffixTextBox)
-        Me.FooterPanel2.Location = New System.Drawing.Point(8, 2488)
+        Me.FooterPanel2.Location = New System.Drawing.Point(8, 2368)
         Me.FooterPanel2.Name = "FooterPanel2"
         Me.FooterPanel2.Size = New System.Drawing.Size(738, 68)
         '
@@ -2653,7 +2670,7 @@ Partial Class FRM_ModSupport
         'MseGroup
         '
         Me.MseGroup.Controls.Add(Me.ConnectStrengthTypeCombo)
-        Me.MseGroup.Location = New System.Drawing.Point(8, 2564)
+        Me.MseGroup.Location = New System.Drawing.Point(8, 2444)
         Me.MseGroup.Name = "MseGroup"
         Me.MseGroup.Size = New System.Drawing.Size(154, 60)
         Me.MseGroup.Text = "Mse"
@@ -2669,7 +2686,7 @@ Partial Class FRM_ModSupport
         Me.MseFixedPanel.Controls.Add(Me.StrengthLabel)
         Me.MseFixedPanel.Controls.Add(Me.StrengthValueLabel)
         Me.MseFixedPanel.Controls.Add(Me.StrengthTextBox)
-        Me.MseFixedPanel.Location = New System.Drawing.Point(8, 2632)
+        Me.MseFixedPanel.Location = New System.Drawing.Point(8, 2512)
         Me.MseFixedPanel.Name = "MseFixedPanel"
         Me.MseFixedPanel.Size = New System.Drawing.Size(446, 60)
         '
@@ -2697,7 +2714,7 @@ Partial Class FRM_ModSupport
         Me.MseHingePanel.Controls.Add(Me.StrengthOptionLabel)
         Me.MseHingePanel.Controls.Add(Me.StrengthNoteLabel)
         Me.MseHingePanel.Controls.Add(Me.StrengthNoteTextBox)
-        Me.MseHingePanel.Location = New System.Drawing.Point(8, 2700)
+        Me.MseHingePanel.Location = New System.Drawing.Point(8, 2580)
         Me.MseHingePanel.Name = "MseHingePanel"
         Me.MseHingePanel.Size = New System.Drawing.Size(446, 60)
         '
@@ -2731,7 +2748,7 @@ Partial Class FRM_ModSupport
         Me.NoteGroup.Controls.Add(Me.TXT_Lfree)
         Me.NoteGroup.Controls.Add(Me.ThermalTextBox)
         Me.NoteGroup.Controls.Add(Me.BTN_SupportType)
-        Me.NoteGroup.Location = New System.Drawing.Point(8, 2768)
+        Me.NoteGroup.Location = New System.Drawing.Point(8, 2648)
         Me.NoteGroup.Name = "NoteGroup"
         Me.NoteGroup.Size = New System.Drawing.Size(738, 80)
         Me.NoteGroup.Text = "Note"
@@ -2800,7 +2817,7 @@ Partial Class FRM_ModSupport
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.AutoScroll = True
-        Me.ClientSize = New System.Drawing.Size(818, 700)
+        Me.ClientSize = New System.Drawing.Size(1000, 700)
         Me.Controls.Add(Me.MainPanel)
         Me.Controls.Add(Me.MainTabs2)
         Me.Name = "FRM_ModSupport"
@@ -2813,12 +2830,15 @@ Partial Class FRM_ModSupport
         Me.ConnectionPanel.ResumeLayout(False)
         Me.PileTypePanel.ResumeLayout(False)
         Me.BaseReactionPanel.ResumeLayout(False)
+        Me.BaseSlabGroup.ResumeLayout(False)
         Me.ExtraPanel.ResumeLayout(False)
+        Me.ExtraGroupBox.ResumeLayout(False)
         Me.StiffnessPanel.ResumeLayout(False)
         Me.AdjustPanel.ResumeLayout(False)
         Me.AdjustGroupBox.ResumeLayout(False)
         Me.SpringGroup.ResumeLayout(False)
         Me.PyPanel.ResumeLayout(False)
+        Me.PyGroupBox.ResumeLayout(False)
         Me.ResultGroupBox.ResumeLayout(False)
         Me.HeelBlockPanel.ResumeLayout(False)
         Me.DetailPanel.ResumeLayout(False)
@@ -2831,6 +2851,20 @@ Partial Class FRM_ModSupport
         Me.MainTabs.ResumeLayout(False)
         Me.DetailTab.ResumeLayout(False)
         Me.SectionGroup15.ResumeLayout(False)
+        Me.SectionGroup14.ResumeLayout(False)
+        Me.SectionGroup13.ResumeLayout(False)
+        Me.SectionGroup12.ResumeLayout(False)
+        Me.SectionGroup11.ResumeLayout(False)
+        Me.PositionGroupBox.ResumeLayout(False)
+        Me.SectionGroup09.ResumeLayout(False)
+        Me.SectionGroup08.ResumeLayout(False)
+        Me.SectionGroup07.ResumeLayout(False)
+        Me.ActiveGroupBox.ResumeLayout(False)
+        Me.SectionGroup05.ResumeLayout(False)
+        Me.SectionGroup04.ResumeLayout(False)
+        Me.SecondOffsetGroup.ResumeLayout(False)
+        Me.FirstOffsetGroup.ResumeLayout(False)
+        Me.SectionGroup01.ResumeLayout(False)
         Me.PrestressTab.ResumeLayout(False)
         Me.MainTabs2.ResumeLayout(False)
         Me.ResumeLayout(False)

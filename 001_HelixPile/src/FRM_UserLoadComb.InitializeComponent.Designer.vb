@@ -421,9 +421,13 @@ Partial Class FRM_UserLoadComb
         Me.PanelOne.SuspendLayout()
         Me.TabPageOne.SuspendLayout()
         Me.PanelTwo.SuspendLayout()
+        Me.GroupBoxOne.SuspendLayout()
+        Me.GroupBoxTwo.SuspendLayout()
         Me.PanelThree.SuspendLayout()
         Me.GroupBoxThree.SuspendLayout()
         Me.PanelFour.SuspendLayout()
+        Me.GroupBoxFour.SuspendLayout()
+        Me.GroupBoxFive.SuspendLayout()
         Me.PanelSix.SuspendLayout()
         Me.AashtoDetailsGroup.SuspendLayout()
         Me.PanelSeven.SuspendLayout()
@@ -2197,21 +2201,17 @@ Partial Class FRM_UserLoadComb
         '
         Me.TabPageOne.Controls.Add(Me.PanelTwo)
         Me.TabPageOne.Controls.Add(Me.GroupBoxOne)
-        Me.TabPageOne.Controls.Add(Me.GroupBoxTwo)
-        Me.TabPageOne.Controls.Add(Me.PanelThree)
         Me.TabPageOne.Controls.Add(Me.GroupBoxThree)
         Me.TabPageOne.Controls.Add(Me.PanelFour)
         Me.TabPageOne.Controls.Add(Me.PanelFive)
         Me.TabPageOne.Controls.Add(Me.GroupBoxFour)
-        Me.TabPageOne.Controls.Add(Me.GroupBoxFive)
-        Me.TabPageOne.Controls.Add(Me.PanelSix)
         Me.TabPageOne.Controls.Add(Me.AashtoDetailsGroup)
         Me.TabPageOne.Controls.Add(Me.PanelSeven)
         Me.TabPageOne.Controls.Add(Me.AccidentalEc7Panel)
         Me.TabPageOne.Controls.Add(Me.FloodFactorsPanel)
         Me.TabPageOne.Location = New System.Drawing.Point(4, 22)
         Me.TabPageOne.Name = "TabPageOne"
-        Me.TabPageOne.Size = New System.Drawing.Size(754, 1324)
+        Me.TabPageOne.Size = New System.Drawing.Size(754, 1164)
         Me.TabPageOne.AutoScroll = True
         Me.TabPageOne.Text = "Tab Page One"
         '
@@ -2261,16 +2261,18 @@ Partial Class FRM_UserLoadComb
         '
         'GroupBoxOne
         '
+        Me.GroupBoxOne.Controls.Add(Me.GroupBoxTwo)
         Me.GroupBoxOne.Location = New System.Drawing.Point(8, 76)
         Me.GroupBoxOne.Name = "GroupBoxOne"
-        Me.GroupBoxOne.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBoxOne.Size = New System.Drawing.Size(498, 172)
         Me.GroupBoxOne.Text = "Group Box One"
         '
         'GroupBoxTwo
         '
-        Me.GroupBoxTwo.Location = New System.Drawing.Point(8, 144)
+        Me.GroupBoxTwo.Controls.Add(Me.PanelThree)
+        Me.GroupBoxTwo.Location = New System.Drawing.Point(8, 20)
         Me.GroupBoxTwo.Name = "GroupBoxTwo"
-        Me.GroupBoxTwo.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBoxTwo.Size = New System.Drawing.Size(482, 144)
         Me.GroupBoxTwo.Text = "Group Box Two"
         '
         'PanelThree
@@ -2278,7 +2280,7 @@ Partial Class FRM_UserLoadComb
         Me.PanelThree.Controls.Add(Me.PileRList)
         Me.PanelThree.Controls.Add(Me.PileRDeleteButton)
         Me.PanelThree.Controls.Add(Me.PileRAddButton)
-        Me.PanelThree.Location = New System.Drawing.Point(8, 212)
+        Me.PanelThree.Location = New System.Drawing.Point(8, 20)
         Me.PanelThree.Name = "PanelThree"
         Me.PanelThree.Size = New System.Drawing.Size(466, 116)
         '
@@ -2306,7 +2308,7 @@ Partial Class FRM_UserLoadComb
         '
         Me.GroupBoxThree.Controls.Add(Me.LabelSix)
         Me.GroupBoxThree.Controls.Add(Me.PileTypeCombo)
-        Me.GroupBoxThree.Location = New System.Drawing.Point(8, 336)
+        Me.GroupBoxThree.Location = New System.Drawing.Point(8, 256)
         Me.GroupBoxThree.Name = "GroupBoxThree"
         Me.GroupBoxThree.Size = New System.Drawing.Size(300, 60)
         Me.GroupBoxThree.Text = "Group Box Three"
@@ -2328,7 +2330,7 @@ Partial Class FRM_UserLoadComb
         '
         Me.PanelFour.Controls.Add(Me.PileRGrid)
         Me.PanelFour.Controls.Add(Me.AddNewPileRButton)
-        Me.PanelFour.Location = New System.Drawing.Point(8, 404)
+        Me.PanelFour.Location = New System.Drawing.Point(8, 324)
         Me.PanelFour.Name = "PanelFour"
         Me.PanelFour.Size = New System.Drawing.Size(580, 176)
         '
@@ -2376,22 +2378,24 @@ Partial Class FRM_UserLoadComb
         '
         'PanelFive
         '
-        Me.PanelFive.Location = New System.Drawing.Point(8, 588)
+        Me.PanelFive.Location = New System.Drawing.Point(8, 508)
         Me.PanelFive.Name = "PanelFive"
         Me.PanelFive.Size = New System.Drawing.Size(120, 60)
         '
         'GroupBoxFour
         '
-        Me.GroupBoxFour.Location = New System.Drawing.Point(8, 656)
+        Me.GroupBoxFour.Controls.Add(Me.GroupBoxFive)
+        Me.GroupBoxFour.Location = New System.Drawing.Point(8, 576)
         Me.GroupBoxFour.Name = "GroupBoxFour"
-        Me.GroupBoxFour.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBoxFour.Size = New System.Drawing.Size(498, 172)
         Me.GroupBoxFour.Text = "Group Box Four"
         '
         'GroupBoxFive
         '
-        Me.GroupBoxFive.Location = New System.Drawing.Point(8, 724)
+        Me.GroupBoxFive.Controls.Add(Me.PanelSix)
+        Me.GroupBoxFive.Location = New System.Drawing.Point(8, 20)
         Me.GroupBoxFive.Name = "GroupBoxFive"
-        Me.GroupBoxFive.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBoxFive.Size = New System.Drawing.Size(482, 144)
         Me.GroupBoxFive.Text = "Group Box Five"
         '
         'PanelSix
@@ -2399,7 +2403,7 @@ Partial Class FRM_UserLoadComb
         Me.PanelSix.Controls.Add(Me.AashtoPileList)
         Me.PanelSix.Controls.Add(Me.PileAashtoDeleteButton)
         Me.PanelSix.Controls.Add(Me.PileAashtoAddButton)
-        Me.PanelSix.Location = New System.Drawing.Point(8, 792)
+        Me.PanelSix.Location = New System.Drawing.Point(8, 20)
         Me.PanelSix.Name = "PanelSix"
         Me.PanelSix.Size = New System.Drawing.Size(466, 116)
         '
@@ -2427,7 +2431,7 @@ Partial Class FRM_UserLoadComb
         '
         Me.AashtoDetailsGroup.Controls.Add(Me.AashtoSetGrid)
         Me.AashtoDetailsGroup.Controls.Add(Me.SaveButton)
-        Me.AashtoDetailsGroup.Location = New System.Drawing.Point(8, 916)
+        Me.AashtoDetailsGroup.Location = New System.Drawing.Point(8, 756)
         Me.AashtoDetailsGroup.Name = "AashtoDetailsGroup"
         Me.AashtoDetailsGroup.Size = New System.Drawing.Size(580, 188)
         Me.AashtoDetailsGroup.Text = "Aashto Details"
@@ -2452,7 +2456,7 @@ Partial Class FRM_UserLoadComb
         Me.PanelSeven.Controls.Add(Me.LabelSeven)
         Me.PanelSeven.Controls.Add(Me.AashtoSetPileDefaultButton)
         Me.PanelSeven.Controls.Add(Me.HasAccidentalEc7Check)
-        Me.PanelSeven.Location = New System.Drawing.Point(8, 1112)
+        Me.PanelSeven.Location = New System.Drawing.Point(8, 952)
         Me.PanelSeven.Name = "PanelSeven"
         Me.PanelSeven.Size = New System.Drawing.Size(592, 60)
         '
@@ -2512,7 +2516,7 @@ Partial Class FRM_UserLoadComb
         '
         Me.AccidentalEc7Panel.Controls.Add(Me.TextBoxEight)
         Me.AccidentalEc7Panel.Controls.Add(Me.TextBoxNine)
-        Me.AccidentalEc7Panel.Location = New System.Drawing.Point(8, 1180)
+        Me.AccidentalEc7Panel.Location = New System.Drawing.Point(8, 1020)
         Me.AccidentalEc7Panel.Name = "AccidentalEc7Panel"
         Me.AccidentalEc7Panel.Size = New System.Drawing.Size(300, 60)
         '
@@ -2539,7 +2543,7 @@ Partial Class FRM_UserLoadComb
         Me.FloodFactorsPanel.Controls.Add(Me.FloodTextBox3)
         Me.FloodFactorsPanel.Controls.Add(Me.FloodLabel4)
         Me.FloodFactorsPanel.Controls.Add(Me.FloodTextBox4)
-        Me.FloodFactorsPanel.Location = New System.Drawing.Point(8, 1248)
+        Me.FloodFactorsPanel.Location = New System.Drawing.Point(8, 1088)
         Me.FloodFactorsPanel.Name = "FloodFactorsPanel"
         Me.FloodFactorsPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -3228,9 +3232,13 @@ Partial Class FRM_UserLoadComb
         Me.PanelSeven.ResumeLayout(False)
         Me.AashtoDetailsGroup.ResumeLayout(False)
         Me.PanelSix.ResumeLayout(False)
+        Me.GroupBoxFive.ResumeLayout(False)
+        Me.GroupBoxFour.ResumeLayout(False)
         Me.PanelFour.ResumeLayout(False)
         Me.GroupBoxThree.ResumeLayout(False)
         Me.PanelThree.ResumeLayout(False)
+        Me.GroupBoxTwo.ResumeLayout(False)
+        Me.GroupBoxOne.ResumeLayout(False)
         Me.PanelTwo.ResumeLayout(False)
         Me.TabPageOne.ResumeLayout(False)
         Me.PanelOne.ResumeLayout(False)

@@ -305,12 +305,15 @@ Partial Class FootingDesignForm
         Me.SpringsGroup.SuspendLayout()
         Me.SpringsTab.SuspendLayout()
         Me.ExtraTab.SuspendLayout()
+        Me.PilesGroup.SuspendLayout()
         Me.InputPanel.SuspendLayout()
         Me.ValuesPanel.SuspendLayout()
+        Me.MainGroupBox.SuspendLayout()
         Me.SecondaryGroupBox.SuspendLayout()
         Me.MainTabControl.SuspendLayout()
         Me.MainTabPage.SuspendLayout()
         Me.TypeGroupBox.SuspendLayout()
+        Me.UserPointsGroupBox.SuspendLayout()
         Me.UserPointsPanel.SuspendLayout()
         Me.UserPointsRowPanel1.SuspendLayout()
         Me.UserPointsRowPanel2.SuspendLayout()
@@ -972,13 +975,11 @@ Partial Class FootingDesignForm
         '
         Me.ExtraTab.Controls.Add(Me.RegenReinforcementButton)
         Me.ExtraTab.Controls.Add(Me.PilesGroup)
-        Me.ExtraTab.Controls.Add(Me.InputPanel)
         Me.ExtraTab.Controls.Add(Me.ValuesPanel)
         Me.ExtraTab.Controls.Add(Me.MainGroupBox)
-        Me.ExtraTab.Controls.Add(Me.SecondaryGroupBox)
         Me.ExtraTab.Location = New System.Drawing.Point(4, 22)
         Me.ExtraTab.Name = "ExtraTab"
-        Me.ExtraTab.Size = New System.Drawing.Size(754, 416)
+        Me.ExtraTab.Size = New System.Drawing.Size(770, 336)
         Me.ExtraTab.AutoScroll = True
         Me.ExtraTab.Text = "Extra"
         '
@@ -991,9 +992,10 @@ Partial Class FootingDesignForm
         '
         'PilesGroup
         '
+        Me.PilesGroup.Controls.Add(Me.InputPanel)
         Me.PilesGroup.Location = New System.Drawing.Point(8, 40)
         Me.PilesGroup.Name = "PilesGroup"
-        Me.PilesGroup.Size = New System.Drawing.Size(120, 60)
+        Me.PilesGroup.Size = New System.Drawing.Size(754, 96)
         Me.PilesGroup.Text = "Piles"
         '
         'InputPanel
@@ -1007,7 +1009,7 @@ Partial Class FootingDesignForm
         Me.InputPanel.Controls.Add(Me.CTopTextBox)
         Me.InputPanel.Controls.Add(Me.CTopLabel)
         Me.InputPanel.Controls.Add(Me.CBottomLabel)
-        Me.InputPanel.Location = New System.Drawing.Point(8, 108)
+        Me.InputPanel.Location = New System.Drawing.Point(8, 20)
         Me.InputPanel.Name = "InputPanel"
         Me.InputPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1078,7 +1080,7 @@ Partial Class FootingDesignForm
         Me.ValuesPanel.Controls.Add(Me.CBottomTitleLabel)
         Me.ValuesPanel.Controls.Add(Me.BottomXLabel)
         Me.ValuesPanel.Controls.Add(Me.ExtraLabel)
-        Me.ValuesPanel.Location = New System.Drawing.Point(8, 184)
+        Me.ValuesPanel.Location = New System.Drawing.Point(8, 144)
         Me.ValuesPanel.Name = "ValuesPanel"
         Me.ValuesPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1129,9 +1131,10 @@ Partial Class FootingDesignForm
         '
         'MainGroupBox
         '
-        Me.MainGroupBox.Location = New System.Drawing.Point(8, 260)
+        Me.MainGroupBox.Controls.Add(Me.SecondaryGroupBox)
+        Me.MainGroupBox.Location = New System.Drawing.Point(8, 220)
         Me.MainGroupBox.Name = "MainGroupBox"
-        Me.MainGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.MainGroupBox.Size = New System.Drawing.Size(754, 108)
         Me.MainGroupBox.Text = "Main"
         '
         'SecondaryGroupBox
@@ -1144,7 +1147,7 @@ Partial Class FootingDesignForm
         Me.SecondaryGroupBox.Controls.Add(Me.ThirdRadioButton)
         Me.SecondaryGroupBox.Controls.Add(Me.CancelButton)
         Me.SecondaryGroupBox.Controls.Add(Me.OkButton)
-        Me.SecondaryGroupBox.Location = New System.Drawing.Point(8, 328)
+        Me.SecondaryGroupBox.Location = New System.Drawing.Point(8, 20)
         Me.SecondaryGroupBox.Name = "SecondaryGroupBox"
         Me.SecondaryGroupBox.Size = New System.Drawing.Size(738, 80)
         Me.SecondaryGroupBox.Text = "Secondary"
@@ -1220,14 +1223,13 @@ Partial Class FootingDesignForm
         Me.MainTabControl.Controls.Add(Me.MainTabPage)
         Me.MainTabControl.Location = New System.Drawing.Point(8, 200)
         Me.MainTabControl.Name = "MainTabControl"
-        Me.MainTabControl.Size = New System.Drawing.Size(786, 1736)
+        Me.MainTabControl.Size = New System.Drawing.Size(786, 1696)
         '
         'MainTabPage
         '
         Me.MainTabPage.Controls.Add(Me.TitleLabel)
         Me.MainTabPage.Controls.Add(Me.TypeGroupBox)
         Me.MainTabPage.Controls.Add(Me.UserPointsGroupBox)
-        Me.MainTabPage.Controls.Add(Me.UserPointsPanel)
         Me.MainTabPage.Controls.Add(Me.UserPointsRowPanel1)
         Me.MainTabPage.Controls.Add(Me.UserPointsRowPanel2)
         Me.MainTabPage.Controls.Add(Me.UserPointsRowPanel3)
@@ -1238,7 +1240,7 @@ Partial Class FootingDesignForm
         Me.MainTabPage.Controls.Add(Me.SettingsTabControl)
         Me.MainTabPage.Location = New System.Drawing.Point(4, 22)
         Me.MainTabPage.Name = "MainTabPage"
-        Me.MainTabPage.Size = New System.Drawing.Size(778, 1706)
+        Me.MainTabPage.Size = New System.Drawing.Size(778, 1666)
         Me.MainTabPage.AutoScroll = True
         Me.MainTabPage.Text = "Main"
         '
@@ -1340,15 +1342,16 @@ Partial Class FootingDesignForm
         '
         'UserPointsGroupBox
         '
+        Me.UserPointsGroupBox.Controls.Add(Me.UserPointsPanel)
         Me.UserPointsGroupBox.Location = New System.Drawing.Point(8, 156)
         Me.UserPointsGroupBox.Name = "UserPointsGroupBox"
-        Me.UserPointsGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.UserPointsGroupBox.Size = New System.Drawing.Size(170, 88)
         Me.UserPointsGroupBox.Text = "User Points"
         '
         'UserPointsPanel
         '
         Me.UserPointsPanel.Controls.Add(Me.EditUserPointsButton)
-        Me.UserPointsPanel.Location = New System.Drawing.Point(8, 224)
+        Me.UserPointsPanel.Location = New System.Drawing.Point(8, 20)
         Me.UserPointsPanel.Name = "UserPointsPanel"
         Me.UserPointsPanel.Size = New System.Drawing.Size(154, 60)
         '
@@ -1364,7 +1367,7 @@ Partial Class FootingDesignForm
         Me.UserPointsRowPanel1.Controls.Add(Me.UserPointsLabel1)
         Me.UserPointsRowPanel1.Controls.Add(Me.UserPointsTextBox1)
         Me.UserPointsRowPanel1.Controls.Add(Me.PanLabelCo)
-        Me.UserPointsRowPanel1.Location = New System.Drawing.Point(8, 292)
+        Me.UserPointsRowPanel1.Location = New System.Drawing.Point(8, 252)
         Me.UserPointsRowPanel1.Name = "UserPointsRowPanel1"
         Me.UserPointsRowPanel1.Size = New System.Drawing.Size(446, 60)
         '
@@ -1392,7 +1395,7 @@ Partial Class FootingDesignForm
         Me.UserPointsRowPanel2.Controls.Add(Me.UserPointsLabel3)
         Me.UserPointsRowPanel2.Controls.Add(Me.UserPointsTextBox2)
         Me.UserPointsRowPanel2.Controls.Add(Me.PanLabelCs)
-        Me.UserPointsRowPanel2.Location = New System.Drawing.Point(8, 360)
+        Me.UserPointsRowPanel2.Location = New System.Drawing.Point(8, 320)
         Me.UserPointsRowPanel2.Name = "UserPointsRowPanel2"
         Me.UserPointsRowPanel2.Size = New System.Drawing.Size(446, 60)
         '
@@ -1425,7 +1428,7 @@ Partial Class FootingDesignForm
         Me.UserPointsRowPanel3.Controls.Add(Me.BxLabel4)
         Me.UserPointsRowPanel3.Controls.Add(Me.SplitButton)
         Me.UserPointsRowPanel3.Controls.Add(Me.SurfaceCheckBox)
-        Me.UserPointsRowPanel3.Location = New System.Drawing.Point(8, 428)
+        Me.UserPointsRowPanel3.Location = New System.Drawing.Point(8, 388)
         Me.UserPointsRowPanel3.Name = "UserPointsRowPanel3"
         Me.UserPointsRowPanel3.Size = New System.Drawing.Size(738, 68)
         '
@@ -1509,7 +1512,7 @@ Partial Class FootingDesignForm
         Me.DetailPanel.Controls.Add(Me.BTNCancel)
         Me.DetailPanel.Controls.Add(Me.HeaderLabel2)
         Me.DetailPanel.Controls.Add(Me.BottomXRebarCombo)
-        Me.DetailPanel.Location = New System.Drawing.Point(8, 504)
+        Me.DetailPanel.Location = New System.Drawing.Point(8, 464)
         Me.DetailPanel.Name = "DetailPanel"
         Me.DetailPanel.Size = New System.Drawing.Size(738, 152)
         '
@@ -1672,7 +1675,7 @@ Partial Class FootingDesignForm
         Me.TopPanel.Controls.Add(Me.MiddleLabel)
         Me.TopPanel.Controls.Add(Me.RightLabel)
         Me.TopPanel.Controls.Add(Me.BottomRightRowComboBox)
-        Me.TopPanel.Location = New System.Drawing.Point(8, 664)
+        Me.TopPanel.Location = New System.Drawing.Point(8, 624)
         Me.TopPanel.Name = "TopPanel"
         Me.TopPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1746,7 +1749,7 @@ Partial Class FootingDesignForm
         Me.MiddlePanel.Controls.Add(Me.CountLabel)
         Me.MiddlePanel.Controls.Add(Me.TopRightComboBox)
         Me.MiddlePanel.Controls.Add(Me.ReinforcementCheckBox)
-        Me.MiddlePanel.Location = New System.Drawing.Point(8, 740)
+        Me.MiddlePanel.Location = New System.Drawing.Point(8, 700)
         Me.MiddlePanel.Name = "MiddlePanel"
         Me.MiddlePanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1820,7 +1823,7 @@ Partial Class FootingDesignForm
         Me.ReinforcementPanel.Controls.Add(Me.RegenDefaultButton)
         Me.ReinforcementPanel.Controls.Add(Me.RegenStripReinforcementsButton)
         Me.ReinforcementPanel.Controls.Add(Me.EmbedCheckBox)
-        Me.ReinforcementPanel.Location = New System.Drawing.Point(8, 816)
+        Me.ReinforcementPanel.Location = New System.Drawing.Point(8, 776)
         Me.ReinforcementPanel.Name = "ReinforcementPanel"
         Me.ReinforcementPanel.Size = New System.Drawing.Size(446, 60)
         '
@@ -1849,7 +1852,7 @@ Partial Class FootingDesignForm
         '
         Me.SettingsTabControl.Controls.Add(Me.MainTabPage2)
         Me.SettingsTabControl.Controls.Add(Me.PileTabPage)
-        Me.SettingsTabControl.Location = New System.Drawing.Point(8, 884)
+        Me.SettingsTabControl.Location = New System.Drawing.Point(8, 844)
         Me.SettingsTabControl.Name = "SettingsTabControl"
         Me.SettingsTabControl.Size = New System.Drawing.Size(762, 814)
         '
@@ -2371,12 +2374,15 @@ Partial Class FootingDesignForm
         Me.UserPointsRowPanel2.ResumeLayout(False)
         Me.UserPointsRowPanel1.ResumeLayout(False)
         Me.UserPointsPanel.ResumeLayout(False)
+        Me.UserPointsGroupBox.ResumeLayout(False)
         Me.TypeGroupBox.ResumeLayout(False)
         Me.MainTabPage.ResumeLayout(False)
         Me.MainTabControl.ResumeLayout(False)
         Me.SecondaryGroupBox.ResumeLayout(False)
+        Me.MainGroupBox.ResumeLayout(False)
         Me.ValuesPanel.ResumeLayout(False)
         Me.InputPanel.ResumeLayout(False)
+        Me.PilesGroup.ResumeLayout(False)
         Me.ExtraTab.ResumeLayout(False)
         Me.SpringsTab.ResumeLayout(False)
         Me.SpringsGroup.ResumeLayout(False)

@@ -676,96 +676,140 @@ Partial Class OptionsForm
         Me.groupBox15.SuspendLayout()
         Me.panel24.SuspendLayout()
         Me.panel34.SuspendLayout()
+        Me.groupBox34.SuspendLayout()
         Me.panel35.SuspendLayout()
+        Me.groupBox35.SuspendLayout()
         Me.panel36.SuspendLayout()
+        Me.HeaderGroup.SuspendLayout()
+        Me.FooterGroup.SuspendLayout()
         Me.ListGroup.SuspendLayout()
+        Me.DetailsGroup.SuspendLayout()
         Me.HeaderPanel.SuspendLayout()
+        Me.ConnectionGroup.SuspendLayout()
         Me.ConnectionPanel.SuspendLayout()
         Me.MainTabs.SuspendLayout()
         Me.GeneralTab.SuspendLayout()
         Me.AdvancedTabs.SuspendLayout()
         Me.NetworkTab.SuspendLayout()
+        Me.ProxyGroup.SuspendLayout()
         Me.ProxyPanel.SuspendLayout()
+        Me.AuthGroup.SuspendLayout()
         Me.AuthPanel.SuspendLayout()
         Me.KeywordPanel.SuspendLayout()
+        Me.StorageGroup.SuspendLayout()
         Me.StoragePanel.SuspendLayout()
         Me.LoggingTab.SuspendLayout()
+        Me.LogGroup.SuspendLayout()
         Me.LogPanel.SuspendLayout()
+        Me.CacheGroup.SuspendLayout()
         Me.CachePanel.SuspendLayout()
+        Me.ThemeGroup.SuspendLayout()
         Me.ThemePanel.SuspendLayout()
         Me.ArchiveTab.SuspendLayout()
         Me.MainTabs2.SuspendLayout()
         Me.ReportTab.SuspendLayout()
+        Me.OutputGroup.SuspendLayout()
         Me.OutputPanel.SuspendLayout()
+        Me.NetworkGroup.SuspendLayout()
         Me.NetworkPanel.SuspendLayout()
         Me.ProxyPanel2.SuspendLayout()
+        Me.ProxyGroup2.SuspendLayout()
         Me.CacheOptionsPanel.SuspendLayout()
         Me.CacheTab.SuspendLayout()
+        Me.ColorGroup.SuspendLayout()
         Me.ColorPanel.SuspendLayout()
+        Me.TimeGroup.SuspendLayout()
         Me.LocaleGroup.SuspendLayout()
         Me.DetailTabs.SuspendLayout()
         Me.InputTab.SuspendLayout()
+        Me.KeyboardGroup.SuspendLayout()
         Me.KeyboardPanel.SuspendLayout()
         Me.ExportPanel.SuspendLayout()
+        Me.Group1.SuspendLayout()
         Me.Section1.SuspendLayout()
         Me.DefaultPage.SuspendLayout()
+        Me.Group2.SuspendLayout()
         Me.Section2.SuspendLayout()
+        Me.Group3.SuspendLayout()
         Me.Section3.SuspendLayout()
         Me.Page2.SuspendLayout()
+        Me.Group4.SuspendLayout()
         Me.Section4.SuspendLayout()
         Me.Tabs.SuspendLayout()
         Me.Page3.SuspendLayout()
+        Me.Group5.SuspendLayout()
         Me.Section5.SuspendLayout()
         Me.Section6.SuspendLayout()
+        Me.Group6.SuspendLayout()
         Me.Section7.SuspendLayout()
         Me.TabPage1.SuspendLayout()
+        Me.GroupBox1.SuspendLayout()
         Me.Panel1.SuspendLayout()
         Me.GroupBox2.SuspendLayout()
         Me.Panel2.SuspendLayout()
         Me.TabPage2.SuspendLayout()
+        Me.GroupBox3.SuspendLayout()
         Me.Panel3.SuspendLayout()
         Me.TabControl1.SuspendLayout()
         Me.TabPage3.SuspendLayout()
+        Me.GroupBox4.SuspendLayout()
         Me.Panel4.SuspendLayout()
         Me.Panel5.SuspendLayout()
+        Me.GroupBox5.SuspendLayout()
         Me.Panel6.SuspendLayout()
         Me.OptionPage1.SuspendLayout()
+        Me.OptionGroup1.SuspendLayout()
         Me.OptionPanel1.SuspendLayout()
         Me.OptionGroup2.SuspendLayout()
         Me.OptionPanel2.SuspendLayout()
         Me.OptionPage2.SuspendLayout()
+        Me.OptionGroup3.SuspendLayout()
         Me.OptionPanel3.SuspendLayout()
         Me.OptionTabs1.SuspendLayout()
         Me.OptionPage3.SuspendLayout()
+        Me.OptionGroup4.SuspendLayout()
         Me.OptionPanel4.SuspendLayout()
         Me.OptionPanel5.SuspendLayout()
+        Me.OptionGroup5.SuspendLayout()
         Me.OptionPanel6.SuspendLayout()
         Me.OptionPage4.SuspendLayout()
+        Me.OptionGroup6.SuspendLayout()
         Me.OptionPanel7.SuspendLayout()
         Me.GroupBox12.SuspendLayout()
         Me.Panel12.SuspendLayout()
         Me.TabPage12.SuspendLayout()
+        Me.GroupBox22.SuspendLayout()
         Me.Panel22.SuspendLayout()
         Me.TabControl12.SuspendLayout()
         Me.TabPage22.SuspendLayout()
+        Me.GroupBox32.SuspendLayout()
         Me.Panel32.SuspendLayout()
         Me.Panel42.SuspendLayout()
+        Me.GroupBox42.SuspendLayout()
         Me.Panel52.SuspendLayout()
         Me.TabPage32.SuspendLayout()
+        Me.GroupBox52.SuspendLayout()
         Me.Panel62.SuspendLayout()
         Me.GroupBox6.SuspendLayout()
         Me.Panel7.SuspendLayout()
         Me.TabPage13.SuspendLayout()
+        Me.GroupBox13.SuspendLayout()
         Me.Panel13.SuspendLayout()
         Me.TabControl13.SuspendLayout()
         Me.TabPage23.SuspendLayout()
+        Me.GroupBox23.SuspendLayout()
         Me.Panel23.SuspendLayout()
+        Me.GroupBox33.SuspendLayout()
         Me.Panel33.SuspendLayout()
         Me.Panel43.SuspendLayout()
+        Me.GroupBox43.SuspendLayout()
         Me.Panel53.SuspendLayout()
         Me.TabPage33.SuspendLayout()
+        Me.GroupBox53.SuspendLayout()
         Me.Panel63.SuspendLayout()
+        Me.GroupBox62.SuspendLayout()
         Me.Panel72.SuspendLayout()
+        Me.GroupBox7.SuspendLayout()
         Me.Panel8.SuspendLayout()
         Me.Panel10.SuspendLayout()
         Me.SecondPanel.SuspendLayout()
@@ -774,6 +818,7 @@ Partial Class OptionsForm
         Me.FirstTabPage.SuspendLayout()
         Me.FirstGroupBox.SuspendLayout()
         Me.SecondTabPage.SuspendLayout()
+        Me.SecondGroupBox.SuspendLayout()
         Me.SeventhPanel.SuspendLayout()
         CType(Me.LogoBox, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.FirstDataGrid, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -1017,9 +1062,10 @@ Partial Class OptionsForm
         '
         'groupBox34
         '
+        Me.groupBox34.Controls.Add(Me.panel35)
         Me.groupBox34.Location = New System.Drawing.Point(8, 428)
         Me.groupBox34.Name = "groupBox34"
-        Me.groupBox34.Size = New System.Drawing.Size(120, 60)
+        Me.groupBox34.Size = New System.Drawing.Size(608, 88)
         Me.groupBox34.Text = "group Box34"
         '
         'panel35
@@ -1028,7 +1074,7 @@ Partial Class OptionsForm
         Me.panel35.Controls.Add(Me.comboBox45)
         Me.panel35.Controls.Add(Me.label171)
         Me.panel35.Controls.Add(Me.comboBox46)
-        Me.panel35.Location = New System.Drawing.Point(8, 496)
+        Me.panel35.Location = New System.Drawing.Point(8, 20)
         Me.panel35.Name = "panel35"
         Me.panel35.Size = New System.Drawing.Size(592, 60)
         '
@@ -1060,9 +1106,10 @@ Partial Class OptionsForm
         '
         'groupBox35
         '
-        Me.groupBox35.Location = New System.Drawing.Point(8, 564)
+        Me.groupBox35.Controls.Add(Me.panel36)
+        Me.groupBox35.Location = New System.Drawing.Point(8, 524)
         Me.groupBox35.Name = "groupBox35"
-        Me.groupBox35.Size = New System.Drawing.Size(120, 60)
+        Me.groupBox35.Size = New System.Drawing.Size(754, 96)
         Me.groupBox35.Text = "group Box35"
         '
         'panel36
@@ -1073,7 +1120,7 @@ Partial Class OptionsForm
         Me.panel36.Controls.Add(Me.label176)
         Me.panel36.Controls.Add(Me.label177)
         Me.panel36.Controls.Add(Me.comboBox122)
-        Me.panel36.Location = New System.Drawing.Point(8, 632)
+        Me.panel36.Location = New System.Drawing.Point(8, 20)
         Me.panel36.Name = "panel36"
         Me.panel36.Size = New System.Drawing.Size(738, 68)
         '
@@ -1119,22 +1166,24 @@ Partial Class OptionsForm
         '
         'HeaderGroup
         '
-        Me.HeaderGroup.Location = New System.Drawing.Point(8, 708)
+        Me.HeaderGroup.Controls.Add(Me.FooterGroup)
+        Me.HeaderGroup.Location = New System.Drawing.Point(8, 628)
         Me.HeaderGroup.Name = "HeaderGroup"
-        Me.HeaderGroup.Size = New System.Drawing.Size(120, 60)
+        Me.HeaderGroup.Size = New System.Drawing.Size(206, 184)
         Me.HeaderGroup.Text = "Header"
         '
         'FooterGroup
         '
-        Me.FooterGroup.Location = New System.Drawing.Point(8, 776)
+        Me.FooterGroup.Controls.Add(Me.ListGroup)
+        Me.FooterGroup.Location = New System.Drawing.Point(8, 20)
         Me.FooterGroup.Name = "FooterGroup"
-        Me.FooterGroup.Size = New System.Drawing.Size(120, 60)
+        Me.FooterGroup.Size = New System.Drawing.Size(190, 156)
         Me.FooterGroup.Text = "Footer"
         '
         'ListGroup
         '
         Me.ListGroup.Controls.Add(Me.ItemList)
-        Me.ListGroup.Location = New System.Drawing.Point(8, 844)
+        Me.ListGroup.Location = New System.Drawing.Point(8, 20)
         Me.ListGroup.Name = "ListGroup"
         Me.ListGroup.Size = New System.Drawing.Size(174, 128)
         Me.ListGroup.Text = "List"
@@ -1147,9 +1196,10 @@ Partial Class OptionsForm
         '
         'DetailsGroup
         '
-        Me.DetailsGroup.Location = New System.Drawing.Point(8, 980)
+        Me.DetailsGroup.Controls.Add(Me.HeaderPanel)
+        Me.DetailsGroup.Location = New System.Drawing.Point(8, 820)
         Me.DetailsGroup.Name = "DetailsGroup"
-        Me.DetailsGroup.Size = New System.Drawing.Size(120, 60)
+        Me.DetailsGroup.Size = New System.Drawing.Size(754, 172)
         Me.DetailsGroup.Text = "Details"
         '
         'HeaderPanel
@@ -1164,7 +1214,7 @@ Partial Class OptionsForm
         Me.HeaderPanel.Controls.Add(Me.SaveButton)
         Me.HeaderPanel.Controls.Add(Me.ApplyButton)
         Me.HeaderPanel.Controls.Add(Me.LogoBox)
-        Me.HeaderPanel.Location = New System.Drawing.Point(8, 1048)
+        Me.HeaderPanel.Location = New System.Drawing.Point(8, 20)
         Me.HeaderPanel.Name = "HeaderPanel"
         Me.HeaderPanel.Size = New System.Drawing.Size(738, 144)
         '
@@ -1237,16 +1287,17 @@ Partial Class OptionsForm
         '
         'ConnectionGroup
         '
-        Me.ConnectionGroup.Location = New System.Drawing.Point(8, 1200)
+        Me.ConnectionGroup.Controls.Add(Me.ConnectionPanel)
+        Me.ConnectionGroup.Location = New System.Drawing.Point(8, 1000)
         Me.ConnectionGroup.Name = "ConnectionGroup"
-        Me.ConnectionGroup.Size = New System.Drawing.Size(120, 60)
+        Me.ConnectionGroup.Size = New System.Drawing.Size(316, 88)
         Me.ConnectionGroup.Text = "Connection"
         '
         'ConnectionPanel
         '
         Me.ConnectionPanel.Controls.Add(Me.HostLabel)
         Me.ConnectionPanel.Controls.Add(Me.HostCombo)
-        Me.ConnectionPanel.Location = New System.Drawing.Point(8, 1268)
+        Me.ConnectionPanel.Location = New System.Drawing.Point(8, 20)
         Me.ConnectionPanel.Name = "ConnectionPanel"
         Me.ConnectionPanel.Size = New System.Drawing.Size(300, 60)
         '
@@ -1266,16 +1317,16 @@ Partial Class OptionsForm
         'MainTabs
         '
         Me.MainTabs.Controls.Add(Me.GeneralTab)
-        Me.MainTabs.Location = New System.Drawing.Point(8, 1336)
+        Me.MainTabs.Location = New System.Drawing.Point(8, 1096)
         Me.MainTabs.Name = "MainTabs"
-        Me.MainTabs.Size = New System.Drawing.Size(954, 2634)
+        Me.MainTabs.Size = New System.Drawing.Size(970, 2234)
         '
         'GeneralTab
         '
         Me.GeneralTab.Controls.Add(Me.AdvancedTabs)
         Me.GeneralTab.Location = New System.Drawing.Point(4, 22)
         Me.GeneralTab.Name = "GeneralTab"
-        Me.GeneralTab.Size = New System.Drawing.Size(946, 2604)
+        Me.GeneralTab.Size = New System.Drawing.Size(962, 2204)
         Me.GeneralTab.AutoScroll = True
         Me.GeneralTab.Text = "General"
         '
@@ -1292,28 +1343,26 @@ Partial Class OptionsForm
         Me.AdvancedTabs.Controls.Add(Me.ArchiveTab)
         Me.AdvancedTabs.Location = New System.Drawing.Point(8, 8)
         Me.AdvancedTabs.Name = "AdvancedTabs"
-        Me.AdvancedTabs.Size = New System.Drawing.Size(930, 2588)
+        Me.AdvancedTabs.Size = New System.Drawing.Size(946, 2188)
         '
         'NetworkTab
         '
         Me.NetworkTab.Controls.Add(Me.ProxyGroup)
-        Me.NetworkTab.Controls.Add(Me.ProxyPanel)
         Me.NetworkTab.Controls.Add(Me.AuthGroup)
-        Me.NetworkTab.Controls.Add(Me.AuthPanel)
         Me.NetworkTab.Controls.Add(Me.KeywordPanel)
         Me.NetworkTab.Controls.Add(Me.StorageGroup)
-        Me.NetworkTab.Controls.Add(Me.StoragePanel)
         Me.NetworkTab.Location = New System.Drawing.Point(4, 22)
         Me.NetworkTab.Name = "NetworkTab"
-        Me.NetworkTab.Size = New System.Drawing.Size(754, 508)
+        Me.NetworkTab.Size = New System.Drawing.Size(770, 388)
         Me.NetworkTab.AutoScroll = True
         Me.NetworkTab.Text = "Network"
         '
         'ProxyGroup
         '
+        Me.ProxyGroup.Controls.Add(Me.ProxyPanel)
         Me.ProxyGroup.Location = New System.Drawing.Point(8, 8)
         Me.ProxyGroup.Name = "ProxyGroup"
-        Me.ProxyGroup.Size = New System.Drawing.Size(120, 60)
+        Me.ProxyGroup.Size = New System.Drawing.Size(754, 96)
         Me.ProxyGroup.Text = "Proxy"
         '
         'ProxyPanel
@@ -1327,7 +1376,7 @@ Partial Class OptionsForm
         Me.ProxyPanel.Controls.Add(Me.ProxyPortLabel)
         Me.ProxyPanel.Controls.Add(Me.ProxyUserLabel)
         Me.ProxyPanel.Controls.Add(Me.ProxyEnabledCheck)
-        Me.ProxyPanel.Location = New System.Drawing.Point(8, 76)
+        Me.ProxyPanel.Location = New System.Drawing.Point(8, 20)
         Me.ProxyPanel.Name = "ProxyPanel"
         Me.ProxyPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1393,9 +1442,10 @@ Partial Class OptionsForm
         '
         'AuthGroup
         '
-        Me.AuthGroup.Location = New System.Drawing.Point(8, 152)
+        Me.AuthGroup.Controls.Add(Me.AuthPanel)
+        Me.AuthGroup.Location = New System.Drawing.Point(8, 112)
         Me.AuthGroup.Name = "AuthGroup"
-        Me.AuthGroup.Size = New System.Drawing.Size(120, 60)
+        Me.AuthGroup.Size = New System.Drawing.Size(754, 96)
         Me.AuthGroup.Text = "Auth"
         '
         'AuthPanel
@@ -1406,7 +1456,7 @@ Partial Class OptionsForm
         Me.AuthPanel.Controls.Add(Me.AuthDomainLabel)
         Me.AuthPanel.Controls.Add(Me.AuthRealmLabel)
         Me.AuthPanel.Controls.Add(Me.KeywordBox)
-        Me.AuthPanel.Location = New System.Drawing.Point(8, 220)
+        Me.AuthPanel.Location = New System.Drawing.Point(8, 20)
         Me.AuthPanel.Name = "AuthPanel"
         Me.AuthPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1458,7 +1508,7 @@ Partial Class OptionsForm
         Me.KeywordPanel.Controls.Add(Me.TimeoutBox)
         Me.KeywordPanel.Controls.Add(Me.TimeoutLabel)
         Me.KeywordPanel.Controls.Add(Me.TimeoutUnitLabel)
-        Me.KeywordPanel.Location = New System.Drawing.Point(8, 296)
+        Me.KeywordPanel.Location = New System.Drawing.Point(8, 216)
         Me.KeywordPanel.Name = "KeywordPanel"
         Me.KeywordPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1504,9 +1554,10 @@ Partial Class OptionsForm
         '
         'StorageGroup
         '
-        Me.StorageGroup.Location = New System.Drawing.Point(8, 372)
+        Me.StorageGroup.Controls.Add(Me.StoragePanel)
+        Me.StorageGroup.Location = New System.Drawing.Point(8, 292)
         Me.StorageGroup.Name = "StorageGroup"
-        Me.StorageGroup.Size = New System.Drawing.Size(120, 60)
+        Me.StorageGroup.Size = New System.Drawing.Size(754, 88)
         Me.StorageGroup.Text = "Storage"
         '
         'StoragePanel
@@ -1516,7 +1567,7 @@ Partial Class OptionsForm
         Me.StoragePanel.Controls.Add(Me.StorageModeLabel)
         Me.StoragePanel.Controls.Add(Me.StorageModeCombo)
         Me.StoragePanel.Controls.Add(Me.StorageSizeLabel)
-        Me.StoragePanel.Location = New System.Drawing.Point(8, 440)
+        Me.StoragePanel.Location = New System.Drawing.Point(8, 20)
         Me.StoragePanel.Name = "StoragePanel"
         Me.StoragePanel.Size = New System.Drawing.Size(738, 60)
         '
@@ -1556,22 +1607,20 @@ Partial Class OptionsForm
         'LoggingTab
         '
         Me.LoggingTab.Controls.Add(Me.LogGroup)
-        Me.LoggingTab.Controls.Add(Me.LogPanel)
         Me.LoggingTab.Controls.Add(Me.CacheGroup)
-        Me.LoggingTab.Controls.Add(Me.CachePanel)
         Me.LoggingTab.Controls.Add(Me.ThemeGroup)
-        Me.LoggingTab.Controls.Add(Me.ThemePanel)
         Me.LoggingTab.Location = New System.Drawing.Point(4, 22)
         Me.LoggingTab.Name = "LoggingTab"
-        Me.LoggingTab.Size = New System.Drawing.Size(754, 432)
+        Me.LoggingTab.Size = New System.Drawing.Size(770, 312)
         Me.LoggingTab.AutoScroll = True
         Me.LoggingTab.Text = "Logging"
         '
         'LogGroup
         '
+        Me.LogGroup.Controls.Add(Me.LogPanel)
         Me.LogGroup.Location = New System.Drawing.Point(8, 8)
         Me.LogGroup.Name = "LogGroup"
-        Me.LogGroup.Size = New System.Drawing.Size(120, 60)
+        Me.LogGroup.Size = New System.Drawing.Size(754, 96)
         Me.LogGroup.Text = "Log"
         '
         'LogPanel
@@ -1582,7 +1631,7 @@ Partial Class OptionsForm
         Me.LogPanel.Controls.Add(Me.LogSizeLabel)
         Me.LogPanel.Controls.Add(Me.LogSizeBox)
         Me.LogPanel.Controls.Add(Me.LogRotateLabel)
-        Me.LogPanel.Location = New System.Drawing.Point(8, 76)
+        Me.LogPanel.Location = New System.Drawing.Point(8, 20)
         Me.LogPanel.Name = "LogPanel"
         Me.LogPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1628,9 +1677,10 @@ Partial Class OptionsForm
         '
         'CacheGroup
         '
-        Me.CacheGroup.Location = New System.Drawing.Point(8, 152)
+        Me.CacheGroup.Controls.Add(Me.CachePanel)
+        Me.CacheGroup.Location = New System.Drawing.Point(8, 112)
         Me.CacheGroup.Name = "CacheGroup"
-        Me.CacheGroup.Size = New System.Drawing.Size(120, 60)
+        Me.CacheGroup.Size = New System.Drawing.Size(754, 96)
         Me.CacheGroup.Text = "Cache"
         '
         'CachePanel
@@ -1641,7 +1691,7 @@ Partial Class OptionsForm
         Me.CachePanel.Controls.Add(Me.CacheSizeBox)
         Me.CachePanel.Controls.Add(Me.CacheTtlLabel)
         Me.CachePanel.Controls.Add(Me.CacheUnitLabel)
-        Me.CachePanel.Location = New System.Drawing.Point(8, 220)
+        Me.CachePanel.Location = New System.Drawing.Point(8, 20)
         Me.CachePanel.Name = "CachePanel"
         Me.CachePanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1687,9 +1737,10 @@ Partial Class OptionsForm
         '
         'ThemeGroup
         '
-        Me.ThemeGroup.Location = New System.Drawing.Point(8, 296)
+        Me.ThemeGroup.Controls.Add(Me.ThemePanel)
+        Me.ThemeGroup.Location = New System.Drawing.Point(8, 216)
         Me.ThemeGroup.Name = "ThemeGroup"
-        Me.ThemeGroup.Size = New System.Drawing.Size(120, 60)
+        Me.ThemeGroup.Size = New System.Drawing.Size(754, 88)
         Me.ThemeGroup.Text = "Theme"
         '
         'ThemePanel
@@ -1699,7 +1750,7 @@ Partial Class OptionsForm
         Me.ThemePanel.Controls.Add(Me.ThemeNameLabel)
         Me.ThemePanel.Controls.Add(Me.ThemeNameCombo)
         Me.ThemePanel.Controls.Add(Me.StatusLabel)
-        Me.ThemePanel.Location = New System.Drawing.Point(8, 364)
+        Me.ThemePanel.Location = New System.Drawing.Point(8, 20)
         Me.ThemePanel.Name = "ThemePanel"
         Me.ThemePanel.Size = New System.Drawing.Size(738, 60)
         '
@@ -1789,7 +1840,7 @@ Partial Class OptionsForm
         Me.ArchiveTab.Controls.Add(Me.MainTabs2)
         Me.ArchiveTab.Location = New System.Drawing.Point(4, 22)
         Me.ArchiveTab.Name = "ArchiveTab"
-        Me.ArchiveTab.Size = New System.Drawing.Size(922, 2558)
+        Me.ArchiveTab.Size = New System.Drawing.Size(938, 2158)
         Me.ArchiveTab.AutoScroll = True
         Me.ArchiveTab.Text = "Archive"
         '
@@ -1799,28 +1850,26 @@ Partial Class OptionsForm
         Me.MainTabs2.Controls.Add(Me.CacheTab)
         Me.MainTabs2.Location = New System.Drawing.Point(8, 8)
         Me.MainTabs2.Name = "MainTabs2"
-        Me.MainTabs2.Size = New System.Drawing.Size(906, 2542)
+        Me.MainTabs2.Size = New System.Drawing.Size(922, 2142)
         '
         'ReportTab
         '
         Me.ReportTab.Controls.Add(Me.OutputGroup)
-        Me.ReportTab.Controls.Add(Me.OutputPanel)
         Me.ReportTab.Controls.Add(Me.NetworkGroup)
-        Me.ReportTab.Controls.Add(Me.NetworkPanel)
         Me.ReportTab.Controls.Add(Me.ProxyPanel2)
         Me.ReportTab.Controls.Add(Me.ProxyGroup2)
-        Me.ReportTab.Controls.Add(Me.CacheOptionsPanel)
         Me.ReportTab.Location = New System.Drawing.Point(4, 22)
         Me.ReportTab.Name = "ReportTab"
-        Me.ReportTab.Size = New System.Drawing.Size(754, 508)
+        Me.ReportTab.Size = New System.Drawing.Size(770, 388)
         Me.ReportTab.AutoScroll = True
         Me.ReportTab.Text = "Report"
         '
         'OutputGroup
         '
+        Me.OutputGroup.Controls.Add(Me.OutputPanel)
         Me.OutputGroup.Location = New System.Drawing.Point(8, 8)
         Me.OutputGroup.Name = "OutputGroup"
-        Me.OutputGroup.Size = New System.Drawing.Size(120, 60)
+        Me.OutputGroup.Size = New System.Drawing.Size(754, 96)
         Me.OutputGroup.Text = "Output"
         '
         'OutputPanel
@@ -1834,7 +1883,7 @@ Partial Class OptionsForm
         Me.OutputPanel.Controls.Add(Me.OutputSizeLabel)
         Me.OutputPanel.Controls.Add(Me.OutputNoteLabel)
         Me.OutputPanel.Controls.Add(Me.AutoSaveCheck)
-        Me.OutputPanel.Location = New System.Drawing.Point(8, 76)
+        Me.OutputPanel.Location = New System.Drawing.Point(8, 20)
         Me.OutputPanel.Name = "OutputPanel"
         Me.OutputPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1900,9 +1949,10 @@ Partial Class OptionsForm
         '
         'NetworkGroup
         '
-        Me.NetworkGroup.Location = New System.Drawing.Point(8, 152)
+        Me.NetworkGroup.Controls.Add(Me.NetworkPanel)
+        Me.NetworkGroup.Location = New System.Drawing.Point(8, 112)
         Me.NetworkGroup.Name = "NetworkGroup"
-        Me.NetworkGroup.Size = New System.Drawing.Size(120, 60)
+        Me.NetworkGroup.Size = New System.Drawing.Size(754, 96)
         Me.NetworkGroup.Text = "Network"
         '
         'NetworkPanel
@@ -1913,7 +1963,7 @@ Partial Class OptionsForm
         Me.NetworkPanel.Controls.Add(Me.TimeoutLabel2)
         Me.NetworkPanel.Controls.Add(Me.RetryLabel)
         Me.NetworkPanel.Controls.Add(Me.RetryBox)
-        Me.NetworkPanel.Location = New System.Drawing.Point(8, 220)
+        Me.NetworkPanel.Location = New System.Drawing.Point(8, 20)
         Me.NetworkPanel.Name = "NetworkPanel"
         Me.NetworkPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -1965,7 +2015,7 @@ Partial Class OptionsForm
         Me.ProxyPanel2.Controls.Add(Me.ProxyPortBox)
         Me.ProxyPanel2.Controls.Add(Me.ProxyUserLabel2)
         Me.ProxyPanel2.Controls.Add(Me.ProxyPasswordLabel)
-        Me.ProxyPanel2.Location = New System.Drawing.Point(8, 296)
+        Me.ProxyPanel2.Location = New System.Drawing.Point(8, 216)
         Me.ProxyPanel2.Name = "ProxyPanel2"
         Me.ProxyPanel2.Size = New System.Drawing.Size(738, 68)
         '
@@ -2011,9 +2061,10 @@ Partial Class OptionsForm
         '
         'ProxyGroup2
         '
-        Me.ProxyGroup2.Location = New System.Drawing.Point(8, 372)
+        Me.ProxyGroup2.Controls.Add(Me.CacheOptionsPanel)
+        Me.ProxyGroup2.Location = New System.Drawing.Point(8, 292)
         Me.ProxyGroup2.Name = "ProxyGroup2"
-        Me.ProxyGroup2.Size = New System.Drawing.Size(120, 60)
+        Me.ProxyGroup2.Size = New System.Drawing.Size(754, 88)
         Me.ProxyGroup2.Text = "Proxy 2"
         '
         'CacheOptionsPanel
@@ -2023,7 +2074,7 @@ Partial Class OptionsForm
         Me.CacheOptionsPanel.Controls.Add(Me.CacheLimitLabel)
         Me.CacheOptionsPanel.Controls.Add(Me.CacheLimitBox)
         Me.CacheOptionsPanel.Controls.Add(Me.CacheTtlLabel2)
-        Me.CacheOptionsPanel.Location = New System.Drawing.Point(8, 440)
+        Me.CacheOptionsPanel.Location = New System.Drawing.Point(8, 20)
         Me.CacheOptionsPanel.Name = "CacheOptionsPanel"
         Me.CacheOptionsPanel.Size = New System.Drawing.Size(738, 60)
         '
@@ -2063,21 +2114,20 @@ Partial Class OptionsForm
         'CacheTab
         '
         Me.CacheTab.Controls.Add(Me.ColorGroup)
-        Me.CacheTab.Controls.Add(Me.ColorPanel)
         Me.CacheTab.Controls.Add(Me.TimeGroup)
-        Me.CacheTab.Controls.Add(Me.LocaleGroup)
         Me.CacheTab.Controls.Add(Me.DetailTabs)
         Me.CacheTab.Location = New System.Drawing.Point(4, 22)
         Me.CacheTab.Name = "CacheTab"
-        Me.CacheTab.Size = New System.Drawing.Size(898, 2512)
+        Me.CacheTab.Size = New System.Drawing.Size(914, 2112)
         Me.CacheTab.AutoScroll = True
         Me.CacheTab.Text = "Cache"
         '
         'ColorGroup
         '
+        Me.ColorGroup.Controls.Add(Me.ColorPanel)
         Me.ColorGroup.Location = New System.Drawing.Point(8, 8)
         Me.ColorGroup.Name = "ColorGroup"
-        Me.ColorGroup.Size = New System.Drawing.Size(120, 60)
+        Me.ColorGroup.Size = New System.Drawing.Size(754, 124)
         Me.ColorGroup.Text = "Color"
         '
         'ColorPanel
@@ -2093,7 +2143,7 @@ Partial Class OptionsForm
         Me.ColorPanel.Controls.Add(Me.DateFormatBox)
         Me.ColorPanel.Controls.Add(Me.TimeFormatLabel)
         Me.ColorPanel.Controls.Add(Me.TimeZoneLabel)
-        Me.ColorPanel.Location = New System.Drawing.Point(8, 76)
+        Me.ColorPanel.Location = New System.Drawing.Point(8, 20)
         Me.ColorPanel.Name = "ColorPanel"
         Me.ColorPanel.Size = New System.Drawing.Size(738, 96)
         '
@@ -2172,9 +2222,10 @@ Partial Class OptionsForm
         '
         'TimeGroup
         '
-        Me.TimeGroup.Location = New System.Drawing.Point(8, 180)
+        Me.TimeGroup.Controls.Add(Me.LocaleGroup)
+        Me.TimeGroup.Location = New System.Drawing.Point(8, 140)
         Me.TimeGroup.Name = "TimeGroup"
-        Me.TimeGroup.Size = New System.Drawing.Size(120, 60)
+        Me.TimeGroup.Size = New System.Drawing.Size(608, 88)
         Me.TimeGroup.Text = "Time"
         '
         'LocaleGroup
@@ -2183,7 +2234,7 @@ Partial Class OptionsForm
         Me.LocaleGroup.Controls.Add(Me.RegionLabel)
         Me.LocaleGroup.Controls.Add(Me.RegionBox)
         Me.LocaleGroup.Controls.Add(Me.LanguageBox)
-        Me.LocaleGroup.Location = New System.Drawing.Point(8, 248)
+        Me.LocaleGroup.Location = New System.Drawing.Point(8, 20)
         Me.LocaleGroup.Name = "LocaleGroup"
         Me.LocaleGroup.Size = New System.Drawing.Size(592, 60)
         Me.LocaleGroup.Text = "Locale"
@@ -2219,28 +2270,27 @@ Partial Class OptionsForm
         Me.DetailTabs.Controls.Add(Me.InputTab)
         Me.DetailTabs.Controls.Add(Me.DefaultPage)
         Me.DetailTabs.Controls.Add(Me.Page2)
-        Me.DetailTabs.Location = New System.Drawing.Point(8, 316)
+        Me.DetailTabs.Location = New System.Drawing.Point(8, 236)
         Me.DetailTabs.Name = "DetailTabs"
-        Me.DetailTabs.Size = New System.Drawing.Size(882, 2188)
+        Me.DetailTabs.Size = New System.Drawing.Size(898, 1868)
         '
         'InputTab
         '
         Me.InputTab.Controls.Add(Me.KeyboardGroup)
-        Me.InputTab.Controls.Add(Me.KeyboardPanel)
         Me.InputTab.Controls.Add(Me.ExportPanel)
         Me.InputTab.Controls.Add(Me.Group1)
-        Me.InputTab.Controls.Add(Me.Section1)
         Me.InputTab.Location = New System.Drawing.Point(4, 22)
         Me.InputTab.Name = "InputTab"
-        Me.InputTab.Size = New System.Drawing.Size(754, 392)
+        Me.InputTab.Size = New System.Drawing.Size(770, 312)
         Me.InputTab.AutoScroll = True
         Me.InputTab.Text = "Input"
         '
         'KeyboardGroup
         '
+        Me.KeyboardGroup.Controls.Add(Me.KeyboardPanel)
         Me.KeyboardGroup.Location = New System.Drawing.Point(8, 8)
         Me.KeyboardGroup.Name = "KeyboardGroup"
-        Me.KeyboardGroup.Size = New System.Drawing.Size(120, 60)
+        Me.KeyboardGroup.Size = New System.Drawing.Size(754, 96)
         Me.KeyboardGroup.Text = "Keyboard"
         '
         'KeyboardPanel
@@ -2251,7 +2301,7 @@ Partial Class OptionsForm
         Me.KeyboardPanel.Controls.Add(Me.ExportLabel)
         Me.KeyboardPanel.Controls.Add(Me.ImportLabel)
         Me.KeyboardPanel.Controls.Add(Me.ImportPathBox)
-        Me.KeyboardPanel.Location = New System.Drawing.Point(8, 76)
+        Me.KeyboardPanel.Location = New System.Drawing.Point(8, 20)
         Me.KeyboardPanel.Name = "KeyboardPanel"
         Me.KeyboardPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -2309,7 +2359,7 @@ Partial Class OptionsForm
         Me.ExportPanel.Controls.Add(Me.ValueTextBox2)
         Me.ExportPanel.Controls.Add(Me.CaptionLabel3)
         Me.ExportPanel.Controls.Add(Me.CaptionLabel4)
-        Me.ExportPanel.Location = New System.Drawing.Point(8, 152)
+        Me.ExportPanel.Location = New System.Drawing.Point(8, 112)
         Me.ExportPanel.Name = "ExportPanel"
         Me.ExportPanel.Size = New System.Drawing.Size(738, 96)
         '
@@ -2395,9 +2445,10 @@ Partial Class OptionsForm
         '
         'Group1
         '
-        Me.Group1.Location = New System.Drawing.Point(8, 256)
+        Me.Group1.Controls.Add(Me.Section1)
+        Me.Group1.Location = New System.Drawing.Point(8, 216)
         Me.Group1.Name = "Group1"
-        Me.Group1.Size = New System.Drawing.Size(120, 60)
+        Me.Group1.Size = New System.Drawing.Size(754, 88)
         Me.Group1.Text = "1"
         '
         'Section1
@@ -2407,7 +2458,7 @@ Partial Class OptionsForm
         Me.Section1.Controls.Add(Me.CaptionLabel6)
         Me.Section1.Controls.Add(Me.Choice2)
         Me.Section1.Controls.Add(Me.CaptionLabel7)
-        Me.Section1.Location = New System.Drawing.Point(8, 324)
+        Me.Section1.Location = New System.Drawing.Point(8, 20)
         Me.Section1.Name = "Section1"
         Me.Section1.Size = New System.Drawing.Size(738, 60)
         '
@@ -2447,20 +2498,19 @@ Partial Class OptionsForm
         'DefaultPage
         '
         Me.DefaultPage.Controls.Add(Me.Group2)
-        Me.DefaultPage.Controls.Add(Me.Section2)
         Me.DefaultPage.Controls.Add(Me.Group3)
-        Me.DefaultPage.Controls.Add(Me.Section3)
         Me.DefaultPage.Location = New System.Drawing.Point(4, 22)
         Me.DefaultPage.Name = "DefaultPage"
-        Me.DefaultPage.Size = New System.Drawing.Size(754, 352)
+        Me.DefaultPage.Size = New System.Drawing.Size(770, 272)
         Me.DefaultPage.AutoScroll = True
         Me.DefaultPage.Text = "Default Page"
         '
         'Group2
         '
+        Me.Group2.Controls.Add(Me.Section2)
         Me.Group2.Location = New System.Drawing.Point(8, 8)
         Me.Group2.Name = "Group2"
-        Me.Group2.Size = New System.Drawing.Size(120, 60)
+        Me.Group2.Size = New System.Drawing.Size(754, 96)
         Me.Group2.Text = "2"
         '
         'Section2
@@ -2472,7 +2522,7 @@ Partial Class OptionsForm
         Me.Section2.Controls.Add(Me.ValueTextBox4)
         Me.Section2.Controls.Add(Me.CaptionLabel10)
         Me.Section2.Controls.Add(Me.CaptionLabel11)
-        Me.Section2.Location = New System.Drawing.Point(8, 76)
+        Me.Section2.Location = New System.Drawing.Point(8, 20)
         Me.Section2.Name = "Section2"
         Me.Section2.Size = New System.Drawing.Size(738, 68)
         '
@@ -2524,9 +2574,10 @@ Partial Class OptionsForm
         '
         'Group3
         '
-        Me.Group3.Location = New System.Drawing.Point(8, 152)
+        Me.Group3.Controls.Add(Me.Section3)
+        Me.Group3.Location = New System.Drawing.Point(8, 112)
         Me.Group3.Name = "Group3"
-        Me.Group3.Size = New System.Drawing.Size(120, 60)
+        Me.Group3.Size = New System.Drawing.Size(754, 152)
         Me.Group3.Text = "3"
         '
         'Section3
@@ -2549,7 +2600,7 @@ Partial Class OptionsForm
         Me.Section3.Controls.Add(Me.ValueTextBox6)
         Me.Section3.Controls.Add(Me.CaptionLabel20)
         Me.Section3.Controls.Add(Me.CaptionLabel21)
-        Me.Section3.Location = New System.Drawing.Point(8, 220)
+        Me.Section3.Location = New System.Drawing.Point(8, 20)
         Me.Section3.Name = "Section3"
         Me.Section3.Size = New System.Drawing.Size(738, 124)
         '
@@ -2676,19 +2727,19 @@ Partial Class OptionsForm
         'Page2
         '
         Me.Page2.Controls.Add(Me.Group4)
-        Me.Page2.Controls.Add(Me.Section4)
         Me.Page2.Controls.Add(Me.Tabs)
         Me.Page2.Location = New System.Drawing.Point(4, 22)
         Me.Page2.Name = "Page2"
-        Me.Page2.Size = New System.Drawing.Size(874, 2158)
+        Me.Page2.Size = New System.Drawing.Size(890, 1838)
         Me.Page2.AutoScroll = True
         Me.Page2.Text = "Page2"
         '
         'Group4
         '
+        Me.Group4.Controls.Add(Me.Section4)
         Me.Group4.Location = New System.Drawing.Point(8, 8)
         Me.Group4.Name = "Group4"
-        Me.Group4.Size = New System.Drawing.Size(120, 60)
+        Me.Group4.Size = New System.Drawing.Size(754, 124)
         Me.Group4.Text = "4"
         '
         'Section4
@@ -2708,7 +2759,7 @@ Partial Class OptionsForm
         Me.Section4.Controls.Add(Me.CaptionLabel28)
         Me.Section4.Controls.Add(Me.ValueTextBox9)
         Me.Section4.Controls.Add(Me.CaptionLabel29)
-        Me.Section4.Location = New System.Drawing.Point(8, 76)
+        Me.Section4.Location = New System.Drawing.Point(8, 20)
         Me.Section4.Name = "Section4"
         Me.Section4.Size = New System.Drawing.Size(738, 96)
         '
@@ -2817,28 +2868,27 @@ Partial Class OptionsForm
         Me.Tabs.Controls.Add(Me.Page3)
         Me.Tabs.Controls.Add(Me.TabPage1)
         Me.Tabs.Controls.Add(Me.TabPage2)
-        Me.Tabs.Location = New System.Drawing.Point(8, 180)
+        Me.Tabs.Location = New System.Drawing.Point(8, 140)
         Me.Tabs.Name = "Tabs"
-        Me.Tabs.Size = New System.Drawing.Size(858, 1970)
+        Me.Tabs.Size = New System.Drawing.Size(874, 1690)
         '
         'Page3
         '
         Me.Page3.Controls.Add(Me.Group5)
-        Me.Page3.Controls.Add(Me.Section5)
         Me.Page3.Controls.Add(Me.Section6)
         Me.Page3.Controls.Add(Me.Group6)
-        Me.Page3.Controls.Add(Me.Section7)
         Me.Page3.Location = New System.Drawing.Point(4, 22)
         Me.Page3.Name = "Page3"
-        Me.Page3.Size = New System.Drawing.Size(754, 364)
+        Me.Page3.Size = New System.Drawing.Size(770, 284)
         Me.Page3.AutoScroll = True
         Me.Page3.Text = "Page3"
         '
         'Group5
         '
+        Me.Group5.Controls.Add(Me.Section5)
         Me.Group5.Location = New System.Drawing.Point(8, 8)
         Me.Group5.Name = "Group5"
-        Me.Group5.Size = New System.Drawing.Size(120, 60)
+        Me.Group5.Size = New System.Drawing.Size(754, 96)
         Me.Group5.Text = "5"
         '
         'Section5
@@ -2849,7 +2899,7 @@ Partial Class OptionsForm
         Me.Section5.Controls.Add(Me.CaptionLabel32)
         Me.Section5.Controls.Add(Me.CaptionLabel33)
         Me.Section5.Controls.Add(Me.ValueTextBox11)
-        Me.Section5.Location = New System.Drawing.Point(8, 76)
+        Me.Section5.Location = New System.Drawing.Point(8, 20)
         Me.Section5.Name = "Section5"
         Me.Section5.Size = New System.Drawing.Size(738, 68)
         '
@@ -2901,7 +2951,7 @@ Partial Class OptionsForm
         Me.Section6.Controls.Add(Me.ValueTextBox13)
         Me.Section6.Controls.Add(Me.CaptionLabel36)
         Me.Section6.Controls.Add(Me.CaptionLabel37)
-        Me.Section6.Location = New System.Drawing.Point(8, 152)
+        Me.Section6.Location = New System.Drawing.Point(8, 112)
         Me.Section6.Name = "Section6"
         Me.Section6.Size = New System.Drawing.Size(738, 68)
         '
@@ -2947,9 +2997,10 @@ Partial Class OptionsForm
         '
         'Group6
         '
-        Me.Group6.Location = New System.Drawing.Point(8, 228)
+        Me.Group6.Controls.Add(Me.Section7)
+        Me.Group6.Location = New System.Drawing.Point(8, 188)
         Me.Group6.Name = "Group6"
-        Me.Group6.Size = New System.Drawing.Size(120, 60)
+        Me.Group6.Size = New System.Drawing.Size(754, 88)
         Me.Group6.Text = "6"
         '
         'Section7
@@ -2959,7 +3010,7 @@ Partial Class OptionsForm
         Me.Section7.Controls.Add(Me.Label2)
         Me.Section7.Controls.Add(Me.ComboBox2)
         Me.Section7.Controls.Add(Me.Label3)
-        Me.Section7.Location = New System.Drawing.Point(8, 296)
+        Me.Section7.Location = New System.Drawing.Point(8, 20)
         Me.Section7.Name = "Section7"
         Me.Section7.Size = New System.Drawing.Size(738, 60)
         '
@@ -2999,20 +3050,20 @@ Partial Class OptionsForm
         'TabPage1
         '
         Me.TabPage1.Controls.Add(Me.GroupBox1)
-        Me.TabPage1.Controls.Add(Me.Panel1)
         Me.TabPage1.Controls.Add(Me.GroupBox2)
         Me.TabPage1.Controls.Add(Me.Panel2)
         Me.TabPage1.Location = New System.Drawing.Point(4, 22)
         Me.TabPage1.Name = "TabPage1"
-        Me.TabPage1.Size = New System.Drawing.Size(754, 352)
+        Me.TabPage1.Size = New System.Drawing.Size(770, 312)
         Me.TabPage1.AutoScroll = True
         Me.TabPage1.Text = "1"
         '
         'GroupBox1
         '
+        Me.GroupBox1.Controls.Add(Me.Panel1)
         Me.GroupBox1.Location = New System.Drawing.Point(8, 8)
         Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox1.Size = New System.Drawing.Size(754, 152)
         Me.GroupBox1.Text = "1"
         '
         'Panel1
@@ -3033,7 +3084,7 @@ Partial Class OptionsForm
         Me.Panel1.Controls.Add(Me.Label11)
         Me.Panel1.Controls.Add(Me.Label12)
         Me.Panel1.Controls.Add(Me.CheckBox1)
-        Me.Panel1.Location = New System.Drawing.Point(8, 76)
+        Me.Panel1.Location = New System.Drawing.Point(8, 20)
         Me.Panel1.Name = "Panel1"
         Me.Panel1.Size = New System.Drawing.Size(738, 124)
         '
@@ -3146,7 +3197,7 @@ Partial Class OptionsForm
         'GroupBox2
         '
         Me.GroupBox2.Controls.Add(Me.CheckBox2)
-        Me.GroupBox2.Location = New System.Drawing.Point(8, 208)
+        Me.GroupBox2.Location = New System.Drawing.Point(8, 168)
         Me.GroupBox2.Name = "GroupBox2"
         Me.GroupBox2.Size = New System.Drawing.Size(154, 60)
         Me.GroupBox2.Text = "2"
@@ -3168,7 +3219,7 @@ Partial Class OptionsForm
         Me.Panel2.Controls.Add(Me.Label16)
         Me.Panel2.Controls.Add(Me.ComboBox7)
         Me.Panel2.Controls.Add(Me.Label17)
-        Me.Panel2.Location = New System.Drawing.Point(8, 276)
+        Me.Panel2.Location = New System.Drawing.Point(8, 236)
         Me.Panel2.Name = "Panel2"
         Me.Panel2.Size = New System.Drawing.Size(738, 68)
         '
@@ -3228,19 +3279,19 @@ Partial Class OptionsForm
         'TabPage2
         '
         Me.TabPage2.Controls.Add(Me.GroupBox3)
-        Me.TabPage2.Controls.Add(Me.Panel3)
         Me.TabPage2.Controls.Add(Me.TabControl1)
         Me.TabPage2.Location = New System.Drawing.Point(4, 22)
         Me.TabPage2.Name = "TabPage2"
-        Me.TabPage2.Size = New System.Drawing.Size(850, 1940)
+        Me.TabPage2.Size = New System.Drawing.Size(866, 1660)
         Me.TabPage2.AutoScroll = True
         Me.TabPage2.Text = "2"
         '
         'GroupBox3
         '
+        Me.GroupBox3.Controls.Add(Me.Panel3)
         Me.GroupBox3.Location = New System.Drawing.Point(8, 8)
         Me.GroupBox3.Name = "GroupBox3"
-        Me.GroupBox3.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox3.Size = New System.Drawing.Size(754, 124)
         Me.GroupBox3.Text = "3"
         '
         'Panel3
@@ -3257,7 +3308,7 @@ Partial Class OptionsForm
         Me.Panel3.Controls.Add(Me.Label23)
         Me.Panel3.Controls.Add(Me.Label24)
         Me.Panel3.Controls.Add(Me.CheckBox3)
-        Me.Panel3.Location = New System.Drawing.Point(8, 76)
+        Me.Panel3.Location = New System.Drawing.Point(8, 20)
         Me.Panel3.Name = "Panel3"
         Me.Panel3.Size = New System.Drawing.Size(738, 96)
         '
@@ -3346,28 +3397,27 @@ Partial Class OptionsForm
         Me.TabControl1.Controls.Add(Me.TabPage3)
         Me.TabControl1.Controls.Add(Me.OptionPage1)
         Me.TabControl1.Controls.Add(Me.OptionPage2)
-        Me.TabControl1.Location = New System.Drawing.Point(8, 180)
+        Me.TabControl1.Location = New System.Drawing.Point(8, 140)
         Me.TabControl1.Name = "TabControl1"
-        Me.TabControl1.Size = New System.Drawing.Size(834, 1752)
+        Me.TabControl1.Size = New System.Drawing.Size(850, 1512)
         '
         'TabPage3
         '
         Me.TabPage3.Controls.Add(Me.GroupBox4)
-        Me.TabPage3.Controls.Add(Me.Panel4)
         Me.TabPage3.Controls.Add(Me.Panel5)
         Me.TabPage3.Controls.Add(Me.GroupBox5)
-        Me.TabPage3.Controls.Add(Me.Panel6)
         Me.TabPage3.Location = New System.Drawing.Point(4, 22)
         Me.TabPage3.Name = "TabPage3"
-        Me.TabPage3.Size = New System.Drawing.Size(754, 392)
+        Me.TabPage3.Size = New System.Drawing.Size(770, 312)
         Me.TabPage3.AutoScroll = True
         Me.TabPage3.Text = "3"
         '
         'GroupBox4
         '
+        Me.GroupBox4.Controls.Add(Me.Panel4)
         Me.GroupBox4.Location = New System.Drawing.Point(8, 8)
         Me.GroupBox4.Name = "GroupBox4"
-        Me.GroupBox4.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox4.Size = New System.Drawing.Size(754, 96)
         Me.GroupBox4.Text = "4"
         '
         'Panel4
@@ -3378,7 +3428,7 @@ Partial Class OptionsForm
         Me.Panel4.Controls.Add(Me.Label27)
         Me.Panel4.Controls.Add(Me.Label28)
         Me.Panel4.Controls.Add(Me.TextBox8)
-        Me.Panel4.Location = New System.Drawing.Point(8, 76)
+        Me.Panel4.Location = New System.Drawing.Point(8, 20)
         Me.Panel4.Name = "Panel4"
         Me.Panel4.Size = New System.Drawing.Size(738, 68)
         '
@@ -3436,7 +3486,7 @@ Partial Class OptionsForm
         Me.Panel5.Controls.Add(Me.TextBox12)
         Me.Panel5.Controls.Add(Me.Label35)
         Me.Panel5.Controls.Add(Me.Label36)
-        Me.Panel5.Location = New System.Drawing.Point(8, 152)
+        Me.Panel5.Location = New System.Drawing.Point(8, 112)
         Me.Panel5.Name = "Panel5"
         Me.Panel5.Size = New System.Drawing.Size(738, 96)
         '
@@ -3522,9 +3572,10 @@ Partial Class OptionsForm
         '
         'GroupBox5
         '
-        Me.GroupBox5.Location = New System.Drawing.Point(8, 256)
+        Me.GroupBox5.Controls.Add(Me.Panel6)
+        Me.GroupBox5.Location = New System.Drawing.Point(8, 216)
         Me.GroupBox5.Name = "GroupBox5"
-        Me.GroupBox5.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox5.Size = New System.Drawing.Size(754, 88)
         Me.GroupBox5.Text = "5"
         '
         'Panel6
@@ -3534,7 +3585,7 @@ Partial Class OptionsForm
         Me.Panel6.Controls.Add(Me.Label38)
         Me.Panel6.Controls.Add(Me.ComboBox11)
         Me.Panel6.Controls.Add(Me.Label39)
-        Me.Panel6.Location = New System.Drawing.Point(8, 324)
+        Me.Panel6.Location = New System.Drawing.Point(8, 20)
         Me.Panel6.Name = "Panel6"
         Me.Panel6.Size = New System.Drawing.Size(738, 60)
         '
@@ -3574,20 +3625,20 @@ Partial Class OptionsForm
         'OptionPage1
         '
         Me.OptionPage1.Controls.Add(Me.OptionGroup1)
-        Me.OptionPage1.Controls.Add(Me.OptionPanel1)
         Me.OptionPage1.Controls.Add(Me.OptionGroup2)
         Me.OptionPage1.Controls.Add(Me.OptionPanel2)
         Me.OptionPage1.Location = New System.Drawing.Point(4, 22)
         Me.OptionPage1.Name = "OptionPage1"
-        Me.OptionPage1.Size = New System.Drawing.Size(754, 352)
+        Me.OptionPage1.Size = New System.Drawing.Size(770, 312)
         Me.OptionPage1.AutoScroll = True
         Me.OptionPage1.Text = "Option Page1"
         '
         'OptionGroup1
         '
+        Me.OptionGroup1.Controls.Add(Me.OptionPanel1)
         Me.OptionGroup1.Location = New System.Drawing.Point(8, 8)
         Me.OptionGroup1.Name = "OptionGroup1"
-        Me.OptionGroup1.Size = New System.Drawing.Size(120, 60)
+        Me.OptionGroup1.Size = New System.Drawing.Size(754, 152)
         Me.OptionGroup1.Text = "Option 1"
         '
         'OptionPanel1
@@ -3608,7 +3659,7 @@ Partial Class OptionsForm
         Me.OptionPanel1.Controls.Add(Me.OptionLabel8)
         Me.OptionPanel1.Controls.Add(Me.OptionLabel9)
         Me.OptionPanel1.Controls.Add(Me.OptionCheck1)
-        Me.OptionPanel1.Location = New System.Drawing.Point(8, 76)
+        Me.OptionPanel1.Location = New System.Drawing.Point(8, 20)
         Me.OptionPanel1.Name = "OptionPanel1"
         Me.OptionPanel1.Size = New System.Drawing.Size(738, 124)
         '
@@ -3721,7 +3772,7 @@ Partial Class OptionsForm
         'OptionGroup2
         '
         Me.OptionGroup2.Controls.Add(Me.OptionCheck2)
-        Me.OptionGroup2.Location = New System.Drawing.Point(8, 208)
+        Me.OptionGroup2.Location = New System.Drawing.Point(8, 168)
         Me.OptionGroup2.Name = "OptionGroup2"
         Me.OptionGroup2.Size = New System.Drawing.Size(154, 60)
         Me.OptionGroup2.Text = "Option 2"
@@ -3743,7 +3794,7 @@ Partial Class OptionsForm
         Me.OptionPanel2.Controls.Add(Me.OptionLabel13)
         Me.OptionPanel2.Controls.Add(Me.OptionCombo5)
         Me.OptionPanel2.Controls.Add(Me.OptionLabel14)
-        Me.OptionPanel2.Location = New System.Drawing.Point(8, 276)
+        Me.OptionPanel2.Location = New System.Drawing.Point(8, 236)
         Me.OptionPanel2.Name = "OptionPanel2"
         Me.OptionPanel2.Size = New System.Drawing.Size(738, 68)
         '
@@ -3803,19 +3854,19 @@ Partial Class OptionsForm
         'OptionPage2
         '
         Me.OptionPage2.Controls.Add(Me.OptionGroup3)
-        Me.OptionPage2.Controls.Add(Me.OptionPanel3)
         Me.OptionPage2.Controls.Add(Me.OptionTabs1)
         Me.OptionPage2.Location = New System.Drawing.Point(4, 22)
         Me.OptionPage2.Name = "OptionPage2"
-        Me.OptionPage2.Size = New System.Drawing.Size(826, 1722)
+        Me.OptionPage2.Size = New System.Drawing.Size(842, 1482)
         Me.OptionPage2.AutoScroll = True
         Me.OptionPage2.Text = "Option Page2"
         '
         'OptionGroup3
         '
+        Me.OptionGroup3.Controls.Add(Me.OptionPanel3)
         Me.OptionGroup3.Location = New System.Drawing.Point(8, 8)
         Me.OptionGroup3.Name = "OptionGroup3"
-        Me.OptionGroup3.Size = New System.Drawing.Size(120, 60)
+        Me.OptionGroup3.Size = New System.Drawing.Size(754, 124)
         Me.OptionGroup3.Text = "Option 3"
         '
         'OptionPanel3
@@ -3832,7 +3883,7 @@ Partial Class OptionsForm
         Me.OptionPanel3.Controls.Add(Me.OptionLabel20)
         Me.OptionPanel3.Controls.Add(Me.OptionLabel21)
         Me.OptionPanel3.Controls.Add(Me.OptionCheck3)
-        Me.OptionPanel3.Location = New System.Drawing.Point(8, 76)
+        Me.OptionPanel3.Location = New System.Drawing.Point(8, 20)
         Me.OptionPanel3.Name = "OptionPanel3"
         Me.OptionPanel3.Size = New System.Drawing.Size(738, 96)
         '
@@ -3921,28 +3972,27 @@ Partial Class OptionsForm
         Me.OptionTabs1.Controls.Add(Me.OptionPage3)
         Me.OptionTabs1.Controls.Add(Me.OptionPage4)
         Me.OptionTabs1.Controls.Add(Me.TabPage12)
-        Me.OptionTabs1.Location = New System.Drawing.Point(8, 180)
+        Me.OptionTabs1.Location = New System.Drawing.Point(8, 140)
         Me.OptionTabs1.Name = "OptionTabs1"
-        Me.OptionTabs1.Size = New System.Drawing.Size(810, 1534)
+        Me.OptionTabs1.Size = New System.Drawing.Size(826, 1334)
         '
         'OptionPage3
         '
         Me.OptionPage3.Controls.Add(Me.OptionGroup4)
-        Me.OptionPage3.Controls.Add(Me.OptionPanel4)
         Me.OptionPage3.Controls.Add(Me.OptionPanel5)
         Me.OptionPage3.Controls.Add(Me.OptionGroup5)
-        Me.OptionPage3.Controls.Add(Me.OptionPanel6)
         Me.OptionPage3.Location = New System.Drawing.Point(4, 22)
         Me.OptionPage3.Name = "OptionPage3"
-        Me.OptionPage3.Size = New System.Drawing.Size(754, 364)
+        Me.OptionPage3.Size = New System.Drawing.Size(770, 284)
         Me.OptionPage3.AutoScroll = True
         Me.OptionPage3.Text = "Option Page3"
         '
         'OptionGroup4
         '
+        Me.OptionGroup4.Controls.Add(Me.OptionPanel4)
         Me.OptionGroup4.Location = New System.Drawing.Point(8, 8)
         Me.OptionGroup4.Name = "OptionGroup4"
-        Me.OptionGroup4.Size = New System.Drawing.Size(120, 60)
+        Me.OptionGroup4.Size = New System.Drawing.Size(754, 96)
         Me.OptionGroup4.Text = "Option 4"
         '
         'OptionPanel4
@@ -3953,7 +4003,7 @@ Partial Class OptionsForm
         Me.OptionPanel4.Controls.Add(Me.OptionLabel24)
         Me.OptionPanel4.Controls.Add(Me.OptionLabel25)
         Me.OptionPanel4.Controls.Add(Me.OptionText8)
-        Me.OptionPanel4.Location = New System.Drawing.Point(8, 76)
+        Me.OptionPanel4.Location = New System.Drawing.Point(8, 20)
         Me.OptionPanel4.Name = "OptionPanel4"
         Me.OptionPanel4.Size = New System.Drawing.Size(738, 68)
         '
@@ -4005,7 +4055,7 @@ Partial Class OptionsForm
         Me.OptionPanel5.Controls.Add(Me.OptionText10)
         Me.OptionPanel5.Controls.Add(Me.OptionLabel28)
         Me.OptionPanel5.Controls.Add(Me.OptionLabel29)
-        Me.OptionPanel5.Location = New System.Drawing.Point(8, 152)
+        Me.OptionPanel5.Location = New System.Drawing.Point(8, 112)
         Me.OptionPanel5.Name = "OptionPanel5"
         Me.OptionPanel5.Size = New System.Drawing.Size(738, 68)
         '
@@ -4051,9 +4101,10 @@ Partial Class OptionsForm
         '
         'OptionGroup5
         '
-        Me.OptionGroup5.Location = New System.Drawing.Point(8, 228)
+        Me.OptionGroup5.Controls.Add(Me.OptionPanel6)
+        Me.OptionGroup5.Location = New System.Drawing.Point(8, 188)
         Me.OptionGroup5.Name = "OptionGroup5"
-        Me.OptionGroup5.Size = New System.Drawing.Size(120, 60)
+        Me.OptionGroup5.Size = New System.Drawing.Size(754, 88)
         Me.OptionGroup5.Text = "Option 5"
         '
         'OptionPanel6
@@ -4063,7 +4114,7 @@ Partial Class OptionsForm
         Me.OptionPanel6.Controls.Add(Me.OptionLabel31)
         Me.OptionPanel6.Controls.Add(Me.OptionCombo9)
         Me.OptionPanel6.Controls.Add(Me.OptionLabel32)
-        Me.OptionPanel6.Location = New System.Drawing.Point(8, 296)
+        Me.OptionPanel6.Location = New System.Drawing.Point(8, 20)
         Me.OptionPanel6.Name = "OptionPanel6"
         Me.OptionPanel6.Size = New System.Drawing.Size(738, 60)
         '
@@ -4103,20 +4154,20 @@ Partial Class OptionsForm
         'OptionPage4
         '
         Me.OptionPage4.Controls.Add(Me.OptionGroup6)
-        Me.OptionPage4.Controls.Add(Me.OptionPanel7)
         Me.OptionPage4.Controls.Add(Me.GroupBox12)
         Me.OptionPage4.Controls.Add(Me.Panel12)
         Me.OptionPage4.Location = New System.Drawing.Point(4, 22)
         Me.OptionPage4.Name = "OptionPage4"
-        Me.OptionPage4.Size = New System.Drawing.Size(754, 352)
+        Me.OptionPage4.Size = New System.Drawing.Size(770, 312)
         Me.OptionPage4.AutoScroll = True
         Me.OptionPage4.Text = "Option Page4"
         '
         'OptionGroup6
         '
+        Me.OptionGroup6.Controls.Add(Me.OptionPanel7)
         Me.OptionGroup6.Location = New System.Drawing.Point(8, 8)
         Me.OptionGroup6.Name = "OptionGroup6"
-        Me.OptionGroup6.Size = New System.Drawing.Size(120, 60)
+        Me.OptionGroup6.Size = New System.Drawing.Size(754, 152)
         Me.OptionGroup6.Text = "Option 6"
         '
         'OptionPanel7
@@ -4137,7 +4188,7 @@ Partial Class OptionsForm
         Me.OptionPanel7.Controls.Add(Me.Label310)
         Me.OptionPanel7.Controls.Add(Me.Label42)
         Me.OptionPanel7.Controls.Add(Me.CheckBox12)
-        Me.OptionPanel7.Location = New System.Drawing.Point(8, 76)
+        Me.OptionPanel7.Location = New System.Drawing.Point(8, 20)
         Me.OptionPanel7.Name = "OptionPanel7"
         Me.OptionPanel7.Size = New System.Drawing.Size(738, 124)
         '
@@ -4250,7 +4301,7 @@ Partial Class OptionsForm
         'GroupBox12
         '
         Me.GroupBox12.Controls.Add(Me.CheckBox22)
-        Me.GroupBox12.Location = New System.Drawing.Point(8, 208)
+        Me.GroupBox12.Location = New System.Drawing.Point(8, 168)
         Me.GroupBox12.Name = "GroupBox12"
         Me.GroupBox12.Size = New System.Drawing.Size(154, 60)
         Me.GroupBox12.Text = "12"
@@ -4272,7 +4323,7 @@ Partial Class OptionsForm
         Me.Panel12.Controls.Add(Me.Label82)
         Me.Panel12.Controls.Add(Me.ComboBox22)
         Me.Panel12.Controls.Add(Me.Label92)
-        Me.Panel12.Location = New System.Drawing.Point(8, 276)
+        Me.Panel12.Location = New System.Drawing.Point(8, 236)
         Me.Panel12.Name = "Panel12"
         Me.Panel12.Size = New System.Drawing.Size(738, 68)
         '
@@ -4332,19 +4383,19 @@ Partial Class OptionsForm
         'TabPage12
         '
         Me.TabPage12.Controls.Add(Me.GroupBox22)
-        Me.TabPage12.Controls.Add(Me.Panel22)
         Me.TabPage12.Controls.Add(Me.TabControl12)
         Me.TabPage12.Location = New System.Drawing.Point(4, 22)
         Me.TabPage12.Name = "TabPage12"
-        Me.TabPage12.Size = New System.Drawing.Size(802, 1504)
+        Me.TabPage12.Size = New System.Drawing.Size(818, 1304)
         Me.TabPage12.AutoScroll = True
         Me.TabPage12.Text = "12"
         '
         'GroupBox22
         '
+        Me.GroupBox22.Controls.Add(Me.Panel22)
         Me.GroupBox22.Location = New System.Drawing.Point(8, 8)
         Me.GroupBox22.Name = "GroupBox22"
-        Me.GroupBox22.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox22.Size = New System.Drawing.Size(754, 124)
         Me.GroupBox22.Text = "22"
         '
         'Panel22
@@ -4361,7 +4412,7 @@ Partial Class OptionsForm
         Me.Panel22.Controls.Add(Me.Label152)
         Me.Panel22.Controls.Add(Me.Label162)
         Me.Panel22.Controls.Add(Me.CheckBox32)
-        Me.Panel22.Location = New System.Drawing.Point(8, 76)
+        Me.Panel22.Location = New System.Drawing.Point(8, 20)
         Me.Panel22.Name = "Panel22"
         Me.Panel22.Size = New System.Drawing.Size(738, 96)
         '
@@ -4450,28 +4501,27 @@ Partial Class OptionsForm
         Me.TabControl12.Controls.Add(Me.TabPage22)
         Me.TabControl12.Controls.Add(Me.TabPage32)
         Me.TabControl12.Controls.Add(Me.TabPage13)
-        Me.TabControl12.Location = New System.Drawing.Point(8, 180)
+        Me.TabControl12.Location = New System.Drawing.Point(8, 140)
         Me.TabControl12.Name = "TabControl12"
-        Me.TabControl12.Size = New System.Drawing.Size(786, 1316)
+        Me.TabControl12.Size = New System.Drawing.Size(802, 1156)
         '
         'TabPage22
         '
         Me.TabPage22.Controls.Add(Me.GroupBox32)
-        Me.TabPage22.Controls.Add(Me.Panel32)
         Me.TabPage22.Controls.Add(Me.Panel42)
         Me.TabPage22.Controls.Add(Me.GroupBox42)
-        Me.TabPage22.Controls.Add(Me.Panel52)
         Me.TabPage22.Location = New System.Drawing.Point(4, 22)
         Me.TabPage22.Name = "TabPage22"
-        Me.TabPage22.Size = New System.Drawing.Size(754, 356)
+        Me.TabPage22.Size = New System.Drawing.Size(770, 276)
         Me.TabPage22.AutoScroll = True
         Me.TabPage22.Text = "22"
         '
         'GroupBox32
         '
+        Me.GroupBox32.Controls.Add(Me.Panel32)
         Me.GroupBox32.Location = New System.Drawing.Point(8, 8)
         Me.GroupBox32.Name = "GroupBox32"
-        Me.GroupBox32.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox32.Size = New System.Drawing.Size(754, 96)
         Me.GroupBox32.Text = "32"
         '
         'Panel32
@@ -4482,7 +4532,7 @@ Partial Class OptionsForm
         Me.Panel32.Controls.Add(Me.Label192)
         Me.Panel32.Controls.Add(Me.Label202)
         Me.Panel32.Controls.Add(Me.TextBox72)
-        Me.Panel32.Location = New System.Drawing.Point(8, 76)
+        Me.Panel32.Location = New System.Drawing.Point(8, 20)
         Me.Panel32.Name = "Panel32"
         Me.Panel32.Size = New System.Drawing.Size(738, 68)
         '
@@ -4531,7 +4581,7 @@ Partial Class OptionsForm
         Me.Panel42.Controls.Add(Me.TextBox82)
         Me.Panel42.Controls.Add(Me.Label212)
         Me.Panel42.Controls.Add(Me.Label222)
-        Me.Panel42.Location = New System.Drawing.Point(8, 152)
+        Me.Panel42.Location = New System.Drawing.Point(8, 112)
         Me.Panel42.Name = "Panel42"
         Me.Panel42.Size = New System.Drawing.Size(446, 60)
         '
@@ -4557,9 +4607,10 @@ Partial Class OptionsForm
         '
         'GroupBox42
         '
-        Me.GroupBox42.Location = New System.Drawing.Point(8, 220)
+        Me.GroupBox42.Controls.Add(Me.Panel52)
+        Me.GroupBox42.Location = New System.Drawing.Point(8, 180)
         Me.GroupBox42.Name = "GroupBox42"
-        Me.GroupBox42.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox42.Size = New System.Drawing.Size(754, 88)
         Me.GroupBox42.Text = "42"
         '
         'Panel52
@@ -4569,7 +4620,7 @@ Partial Class OptionsForm
         Me.Panel52.Controls.Add(Me.Label242)
         Me.Panel52.Controls.Add(Me.ComboBox62)
         Me.Panel52.Controls.Add(Me.Label252)
-        Me.Panel52.Location = New System.Drawing.Point(8, 288)
+        Me.Panel52.Location = New System.Drawing.Point(8, 20)
         Me.Panel52.Name = "Panel52"
         Me.Panel52.Size = New System.Drawing.Size(738, 60)
         '
@@ -4609,20 +4660,20 @@ Partial Class OptionsForm
         'TabPage32
         '
         Me.TabPage32.Controls.Add(Me.GroupBox52)
-        Me.TabPage32.Controls.Add(Me.Panel62)
         Me.TabPage32.Controls.Add(Me.GroupBox6)
         Me.TabPage32.Controls.Add(Me.Panel7)
         Me.TabPage32.Location = New System.Drawing.Point(4, 22)
         Me.TabPage32.Name = "TabPage32"
-        Me.TabPage32.Size = New System.Drawing.Size(754, 352)
+        Me.TabPage32.Size = New System.Drawing.Size(770, 312)
         Me.TabPage32.AutoScroll = True
         Me.TabPage32.Text = "32"
         '
         'GroupBox52
         '
+        Me.GroupBox52.Controls.Add(Me.Panel62)
         Me.GroupBox52.Location = New System.Drawing.Point(8, 8)
         Me.GroupBox52.Name = "GroupBox52"
-        Me.GroupBox52.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox52.Size = New System.Drawing.Size(754, 152)
         Me.GroupBox52.Text = "52"
         '
         'Panel62
@@ -4643,7 +4694,7 @@ Partial Class OptionsForm
         Me.Panel62.Controls.Add(Me.Label332)
         Me.Panel62.Controls.Add(Me.Label342)
         Me.Panel62.Controls.Add(Me.CheckBox4)
-        Me.Panel62.Location = New System.Drawing.Point(8, 76)
+        Me.Panel62.Location = New System.Drawing.Point(8, 20)
         Me.Panel62.Name = "Panel62"
         Me.Panel62.Size = New System.Drawing.Size(738, 124)
         '
@@ -4756,7 +4807,7 @@ Partial Class OptionsForm
         'GroupBox6
         '
         Me.GroupBox6.Controls.Add(Me.CheckBox5)
-        Me.GroupBox6.Location = New System.Drawing.Point(8, 208)
+        Me.GroupBox6.Location = New System.Drawing.Point(8, 168)
         Me.GroupBox6.Name = "GroupBox6"
         Me.GroupBox6.Size = New System.Drawing.Size(154, 60)
         Me.GroupBox6.Text = "6"
@@ -4778,7 +4829,7 @@ Partial Class OptionsForm
         Me.Panel7.Controls.Add(Me.Label382)
         Me.Panel7.Controls.Add(Me.ComboBox13)
         Me.Panel7.Controls.Add(Me.Label111)
-        Me.Panel7.Location = New System.Drawing.Point(8, 276)
+        Me.Panel7.Location = New System.Drawing.Point(8, 236)
         Me.Panel7.Name = "Panel7"
         Me.Panel7.Size = New System.Drawing.Size(738, 68)
         '
@@ -4838,19 +4889,19 @@ Partial Class OptionsForm
         'TabPage13
         '
         Me.TabPage13.Controls.Add(Me.GroupBox13)
-        Me.TabPage13.Controls.Add(Me.Panel13)
         Me.TabPage13.Controls.Add(Me.TabControl13)
         Me.TabPage13.Location = New System.Drawing.Point(4, 22)
         Me.TabPage13.Name = "TabPage13"
-        Me.TabPage13.Size = New System.Drawing.Size(778, 1286)
+        Me.TabPage13.Size = New System.Drawing.Size(794, 1126)
         Me.TabPage13.AutoScroll = True
         Me.TabPage13.Text = "13"
         '
         'GroupBox13
         '
+        Me.GroupBox13.Controls.Add(Me.Panel13)
         Me.GroupBox13.Location = New System.Drawing.Point(8, 8)
         Me.GroupBox13.Name = "GroupBox13"
-        Me.GroupBox13.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox13.Size = New System.Drawing.Size(754, 124)
         Me.GroupBox13.Text = "13"
         '
         'Panel13
@@ -4867,7 +4918,7 @@ Partial Class OptionsForm
         Me.Panel13.Controls.Add(Me.Label73)
         Me.Panel13.Controls.Add(Me.Label83)
         Me.Panel13.Controls.Add(Me.CheckBox13)
-        Me.Panel13.Location = New System.Drawing.Point(8, 76)
+        Me.Panel13.Location = New System.Drawing.Point(8, 20)
         Me.Panel13.Name = "Panel13"
         Me.Panel13.Size = New System.Drawing.Size(738, 96)
         '
@@ -4957,30 +5008,28 @@ Partial Class OptionsForm
         Me.TabControl13.Controls.Add(Me.TabPage33)
         Me.TabControl13.Controls.Add(Me.FirstTabPage)
         Me.TabControl13.Controls.Add(Me.SecondTabPage)
-        Me.TabControl13.Location = New System.Drawing.Point(8, 180)
+        Me.TabControl13.Location = New System.Drawing.Point(8, 140)
         Me.TabControl13.Name = "TabControl13"
-        Me.TabControl13.Size = New System.Drawing.Size(762, 1098)
+        Me.TabControl13.Size = New System.Drawing.Size(778, 978)
         '
         'TabPage23
         '
         Me.TabPage23.Controls.Add(Me.GroupBox23)
-        Me.TabPage23.Controls.Add(Me.Panel23)
         Me.TabPage23.Controls.Add(Me.GroupBox33)
-        Me.TabPage23.Controls.Add(Me.Panel33)
         Me.TabPage23.Controls.Add(Me.Panel43)
         Me.TabPage23.Controls.Add(Me.GroupBox43)
-        Me.TabPage23.Controls.Add(Me.Panel53)
         Me.TabPage23.Location = New System.Drawing.Point(4, 22)
         Me.TabPage23.Name = "TabPage23"
-        Me.TabPage23.Size = New System.Drawing.Size(754, 508)
+        Me.TabPage23.Size = New System.Drawing.Size(770, 388)
         Me.TabPage23.AutoScroll = True
         Me.TabPage23.Text = "23"
         '
         'GroupBox23
         '
+        Me.GroupBox23.Controls.Add(Me.Panel23)
         Me.GroupBox23.Location = New System.Drawing.Point(8, 8)
         Me.GroupBox23.Name = "GroupBox23"
-        Me.GroupBox23.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox23.Size = New System.Drawing.Size(754, 96)
         Me.GroupBox23.Text = "23"
         '
         'Panel23
@@ -4994,7 +5043,7 @@ Partial Class OptionsForm
         Me.Panel23.Controls.Add(Me.Label123)
         Me.Panel23.Controls.Add(Me.Label133)
         Me.Panel23.Controls.Add(Me.CheckBox23)
-        Me.Panel23.Location = New System.Drawing.Point(8, 76)
+        Me.Panel23.Location = New System.Drawing.Point(8, 20)
         Me.Panel23.Name = "Panel23"
         Me.Panel23.Size = New System.Drawing.Size(738, 68)
         '
@@ -5060,9 +5109,10 @@ Partial Class OptionsForm
         '
         'GroupBox33
         '
-        Me.GroupBox33.Location = New System.Drawing.Point(8, 152)
+        Me.GroupBox33.Controls.Add(Me.Panel33)
+        Me.GroupBox33.Location = New System.Drawing.Point(8, 112)
         Me.GroupBox33.Name = "GroupBox33"
-        Me.GroupBox33.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox33.Size = New System.Drawing.Size(754, 96)
         Me.GroupBox33.Text = "33"
         '
         'Panel33
@@ -5073,7 +5123,7 @@ Partial Class OptionsForm
         Me.Panel33.Controls.Add(Me.Label163)
         Me.Panel33.Controls.Add(Me.Label173)
         Me.Panel33.Controls.Add(Me.TextBox53)
-        Me.Panel33.Location = New System.Drawing.Point(8, 220)
+        Me.Panel33.Location = New System.Drawing.Point(8, 20)
         Me.Panel33.Name = "Panel33"
         Me.Panel33.Size = New System.Drawing.Size(738, 68)
         '
@@ -5125,7 +5175,7 @@ Partial Class OptionsForm
         Me.Panel43.Controls.Add(Me.TextBox73)
         Me.Panel43.Controls.Add(Me.Label203)
         Me.Panel43.Controls.Add(Me.Label213)
-        Me.Panel43.Location = New System.Drawing.Point(8, 296)
+        Me.Panel43.Location = New System.Drawing.Point(8, 216)
         Me.Panel43.Name = "Panel43"
         Me.Panel43.Size = New System.Drawing.Size(738, 68)
         '
@@ -5171,9 +5221,10 @@ Partial Class OptionsForm
         '
         'GroupBox43
         '
-        Me.GroupBox43.Location = New System.Drawing.Point(8, 372)
+        Me.GroupBox43.Controls.Add(Me.Panel53)
+        Me.GroupBox43.Location = New System.Drawing.Point(8, 292)
         Me.GroupBox43.Name = "GroupBox43"
-        Me.GroupBox43.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox43.Size = New System.Drawing.Size(754, 88)
         Me.GroupBox43.Text = "43"
         '
         'Panel53
@@ -5183,7 +5234,7 @@ Partial Class OptionsForm
         Me.Panel53.Controls.Add(Me.Label233)
         Me.Panel53.Controls.Add(Me.ComboBox73)
         Me.Panel53.Controls.Add(Me.Label243)
-        Me.Panel53.Location = New System.Drawing.Point(8, 440)
+        Me.Panel53.Location = New System.Drawing.Point(8, 20)
         Me.Panel53.Name = "Panel53"
         Me.Panel53.Size = New System.Drawing.Size(738, 60)
         '
@@ -5223,11 +5274,8 @@ Partial Class OptionsForm
         'TabPage33
         '
         Me.TabPage33.Controls.Add(Me.GroupBox53)
-        Me.TabPage33.Controls.Add(Me.Panel63)
         Me.TabPage33.Controls.Add(Me.GroupBox62)
-        Me.TabPage33.Controls.Add(Me.Panel72)
         Me.TabPage33.Controls.Add(Me.GroupBox7)
-        Me.TabPage33.Controls.Add(Me.Panel8)
         Me.TabPage33.Controls.Add(Me.Panel9)
         Me.TabPage33.Controls.Add(Me.Panel10)
         Me.TabPage33.Controls.Add(Me.FirstPanel)
@@ -5238,15 +5286,16 @@ Partial Class OptionsForm
         Me.TabPage33.Controls.Add(Me.SixthPanel)
         Me.TabPage33.Location = New System.Drawing.Point(4, 22)
         Me.TabPage33.Name = "TabPage33"
-        Me.TabPage33.Size = New System.Drawing.Size(754, 1068)
+        Me.TabPage33.Size = New System.Drawing.Size(770, 948)
         Me.TabPage33.AutoScroll = True
         Me.TabPage33.Text = "33"
         '
         'GroupBox53
         '
+        Me.GroupBox53.Controls.Add(Me.Panel63)
         Me.GroupBox53.Location = New System.Drawing.Point(8, 8)
         Me.GroupBox53.Name = "GroupBox53"
-        Me.GroupBox53.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox53.Size = New System.Drawing.Size(754, 96)
         Me.GroupBox53.Text = "53"
         '
         'Panel63
@@ -5257,7 +5306,7 @@ Partial Class OptionsForm
         Me.Panel63.Controls.Add(Me.Label273)
         Me.Panel63.Controls.Add(Me.TextBox93)
         Me.Panel63.Controls.Add(Me.Label283)
-        Me.Panel63.Location = New System.Drawing.Point(8, 76)
+        Me.Panel63.Location = New System.Drawing.Point(8, 20)
         Me.Panel63.Name = "Panel63"
         Me.Panel63.Size = New System.Drawing.Size(738, 68)
         '
@@ -5303,9 +5352,10 @@ Partial Class OptionsForm
         '
         'GroupBox62
         '
-        Me.GroupBox62.Location = New System.Drawing.Point(8, 152)
+        Me.GroupBox62.Controls.Add(Me.Panel72)
+        Me.GroupBox62.Location = New System.Drawing.Point(8, 112)
         Me.GroupBox62.Name = "GroupBox62"
-        Me.GroupBox62.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox62.Size = New System.Drawing.Size(754, 96)
         Me.GroupBox62.Text = "62"
         '
         'Panel72
@@ -5317,7 +5367,7 @@ Partial Class OptionsForm
         Me.Panel72.Controls.Add(Me.TextBox113)
         Me.Panel72.Controls.Add(Me.Label313)
         Me.Panel72.Controls.Add(Me.Label323)
-        Me.Panel72.Location = New System.Drawing.Point(8, 220)
+        Me.Panel72.Location = New System.Drawing.Point(8, 20)
         Me.Panel72.Name = "Panel72"
         Me.Panel72.Size = New System.Drawing.Size(738, 68)
         '
@@ -5369,9 +5419,10 @@ Partial Class OptionsForm
         '
         'GroupBox7
         '
-        Me.GroupBox7.Location = New System.Drawing.Point(8, 296)
+        Me.GroupBox7.Controls.Add(Me.Panel8)
+        Me.GroupBox7.Location = New System.Drawing.Point(8, 216)
         Me.GroupBox7.Name = "GroupBox7"
-        Me.GroupBox7.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox7.Size = New System.Drawing.Size(754, 88)
         Me.GroupBox7.Text = "7"
         '
         'Panel8
@@ -5381,7 +5432,7 @@ Partial Class OptionsForm
         Me.Panel8.Controls.Add(Me.Label343)
         Me.Panel8.Controls.Add(Me.ComboBox103)
         Me.Panel8.Controls.Add(Me.Label353)
-        Me.Panel8.Location = New System.Drawing.Point(8, 364)
+        Me.Panel8.Location = New System.Drawing.Point(8, 20)
         Me.Panel8.Name = "Panel8"
         Me.Panel8.Size = New System.Drawing.Size(738, 60)
         '
@@ -5420,7 +5471,7 @@ Partial Class OptionsForm
         '
         'Panel9
         '
-        Me.Panel9.Location = New System.Drawing.Point(8, 432)
+        Me.Panel9.Location = New System.Drawing.Point(8, 312)
         Me.Panel9.Name = "Panel9"
         Me.Panel9.Size = New System.Drawing.Size(120, 60)
         '
@@ -5430,7 +5481,7 @@ Partial Class OptionsForm
         Me.Panel10.Controls.Add(Me.Label363)
         Me.Panel10.Controls.Add(Me.Label373)
         Me.Panel10.Controls.Add(Me.Label383)
-        Me.Panel10.Location = New System.Drawing.Point(8, 500)
+        Me.Panel10.Location = New System.Drawing.Point(8, 380)
         Me.Panel10.Name = "Panel10"
         Me.Panel10.Size = New System.Drawing.Size(592, 60)
         '
@@ -5463,7 +5514,7 @@ Partial Class OptionsForm
         '
         'FirstPanel
         '
-        Me.FirstPanel.Location = New System.Drawing.Point(8, 568)
+        Me.FirstPanel.Location = New System.Drawing.Point(8, 448)
         Me.FirstPanel.Name = "FirstPanel"
         Me.FirstPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -5473,7 +5524,7 @@ Partial Class OptionsForm
         Me.SecondPanel.Controls.Add(Me.FirstLabel)
         Me.SecondPanel.Controls.Add(Me.SecondLabel)
         Me.SecondPanel.Controls.Add(Me.ThirdLabel)
-        Me.SecondPanel.Location = New System.Drawing.Point(8, 636)
+        Me.SecondPanel.Location = New System.Drawing.Point(8, 516)
         Me.SecondPanel.Name = "SecondPanel"
         Me.SecondPanel.Size = New System.Drawing.Size(592, 60)
         '
@@ -5506,7 +5557,7 @@ Partial Class OptionsForm
         '
         'ThirdPanel
         '
-        Me.ThirdPanel.Location = New System.Drawing.Point(8, 704)
+        Me.ThirdPanel.Location = New System.Drawing.Point(8, 584)
         Me.ThirdPanel.Name = "ThirdPanel"
         Me.ThirdPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -5516,7 +5567,7 @@ Partial Class OptionsForm
         Me.FourthPanel.Controls.Add(Me.FourthLabel)
         Me.FourthPanel.Controls.Add(Me.FifthLabel)
         Me.FourthPanel.Controls.Add(Me.SixthLabel)
-        Me.FourthPanel.Location = New System.Drawing.Point(8, 772)
+        Me.FourthPanel.Location = New System.Drawing.Point(8, 652)
         Me.FourthPanel.Name = "FourthPanel"
         Me.FourthPanel.Size = New System.Drawing.Size(592, 60)
         '
@@ -5549,7 +5600,7 @@ Partial Class OptionsForm
         '
         'FifthPanel
         '
-        Me.FifthPanel.Location = New System.Drawing.Point(8, 840)
+        Me.FifthPanel.Location = New System.Drawing.Point(8, 720)
         Me.FifthPanel.Name = "FifthPanel"
         Me.FifthPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -5579,7 +5630,7 @@ Partial Class OptionsForm
         Me.SixthPanel.Controls.Add(Me.NineteenthTextBox)
         Me.SixthPanel.Controls.Add(Me.TwentiethTextBox)
         Me.SixthPanel.Controls.Add(Me.TwentyFirstTextBox)
-        Me.SixthPanel.Location = New System.Drawing.Point(8, 908)
+        Me.SixthPanel.Location = New System.Drawing.Point(8, 788)
         Me.SixthPanel.Name = "SixthPanel"
         Me.SixthPanel.Size = New System.Drawing.Size(738, 152)
         '
@@ -5795,10 +5846,9 @@ Partial Class OptionsForm
         Me.SecondTabPage.Controls.Add(Me.ThirdButton)
         Me.SecondTabPage.Controls.Add(Me.SecondDataGrid)
         Me.SecondTabPage.Controls.Add(Me.SecondGroupBox)
-        Me.SecondTabPage.Controls.Add(Me.SeventhPanel)
         Me.SecondTabPage.Location = New System.Drawing.Point(4, 22)
         Me.SecondTabPage.Name = "SecondTabPage"
-        Me.SecondTabPage.Size = New System.Drawing.Size(754, 320)
+        Me.SecondTabPage.Size = New System.Drawing.Size(770, 280)
         Me.SecondTabPage.AutoScroll = True
         Me.SecondTabPage.Text = "Second"
         '
@@ -5828,9 +5878,10 @@ Partial Class OptionsForm
         '
         'SecondGroupBox
         '
+        Me.SecondGroupBox.Controls.Add(Me.SeventhPanel)
         Me.SecondGroupBox.Location = New System.Drawing.Point(8, 176)
         Me.SecondGroupBox.Name = "SecondGroupBox"
-        Me.SecondGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.SecondGroupBox.Size = New System.Drawing.Size(754, 96)
         Me.SecondGroupBox.Text = "Second"
         '
         'SeventhPanel
@@ -5843,7 +5894,7 @@ Partial Class OptionsForm
         Me.SeventhPanel.Controls.Add(Me.TwentySecondTextBox)
         Me.SeventhPanel.Controls.Add(Me.ThirteenthLabel)
         Me.SeventhPanel.Controls.Add(Me.FourteenthLabel)
-        Me.SeventhPanel.Location = New System.Drawing.Point(8, 244)
+        Me.SeventhPanel.Location = New System.Drawing.Point(8, 20)
         Me.SeventhPanel.Name = "SeventhPanel"
         Me.SeventhPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -5910,26 +5961,21 @@ Partial Class OptionsForm
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.AutoScroll = True
-        Me.ClientSize = New System.Drawing.Size(986, 700)
+        Me.ClientSize = New System.Drawing.Size(1000, 700)
         Me.Controls.Add(Me.CancelButton)
         Me.Controls.Add(Me.groupBox15)
         Me.Controls.Add(Me.panel24)
         Me.Controls.Add(Me.tabControl07)
         Me.Controls.Add(Me.panel34)
         Me.Controls.Add(Me.groupBox34)
-        Me.Controls.Add(Me.panel35)
         Me.Controls.Add(Me.groupBox35)
-        Me.Controls.Add(Me.panel36)
         Me.Controls.Add(Me.HeaderGroup)
-        Me.Controls.Add(Me.FooterGroup)
-        Me.Controls.Add(Me.ListGroup)
         Me.Controls.Add(Me.DetailsGroup)
-        Me.Controls.Add(Me.HeaderPanel)
         Me.Controls.Add(Me.ConnectionGroup)
-        Me.Controls.Add(Me.ConnectionPanel)
         Me.Controls.Add(Me.MainTabs)
         Me.Name = "OptionsForm"
         Me.SeventhPanel.ResumeLayout(False)
+        Me.SecondGroupBox.ResumeLayout(False)
         Me.SecondTabPage.ResumeLayout(False)
         Me.FirstGroupBox.ResumeLayout(False)
         Me.FirstTabPage.ResumeLayout(False)
@@ -5938,96 +5984,140 @@ Partial Class OptionsForm
         Me.SecondPanel.ResumeLayout(False)
         Me.Panel10.ResumeLayout(False)
         Me.Panel8.ResumeLayout(False)
+        Me.GroupBox7.ResumeLayout(False)
         Me.Panel72.ResumeLayout(False)
+        Me.GroupBox62.ResumeLayout(False)
         Me.Panel63.ResumeLayout(False)
+        Me.GroupBox53.ResumeLayout(False)
         Me.TabPage33.ResumeLayout(False)
         Me.Panel53.ResumeLayout(False)
+        Me.GroupBox43.ResumeLayout(False)
         Me.Panel43.ResumeLayout(False)
         Me.Panel33.ResumeLayout(False)
+        Me.GroupBox33.ResumeLayout(False)
         Me.Panel23.ResumeLayout(False)
+        Me.GroupBox23.ResumeLayout(False)
         Me.TabPage23.ResumeLayout(False)
         Me.TabControl13.ResumeLayout(False)
         Me.Panel13.ResumeLayout(False)
+        Me.GroupBox13.ResumeLayout(False)
         Me.TabPage13.ResumeLayout(False)
         Me.Panel7.ResumeLayout(False)
         Me.GroupBox6.ResumeLayout(False)
         Me.Panel62.ResumeLayout(False)
+        Me.GroupBox52.ResumeLayout(False)
         Me.TabPage32.ResumeLayout(False)
         Me.Panel52.ResumeLayout(False)
+        Me.GroupBox42.ResumeLayout(False)
         Me.Panel42.ResumeLayout(False)
         Me.Panel32.ResumeLayout(False)
+        Me.GroupBox32.ResumeLayout(False)
         Me.TabPage22.ResumeLayout(False)
         Me.TabControl12.ResumeLayout(False)
         Me.Panel22.ResumeLayout(False)
+        Me.GroupBox22.ResumeLayout(False)
         Me.TabPage12.ResumeLayout(False)
         Me.Panel12.ResumeLayout(False)
         Me.GroupBox12.ResumeLayout(False)
         Me.OptionPanel7.ResumeLayout(False)
+        Me.OptionGroup6.ResumeLayout(False)
         Me.OptionPage4.ResumeLayout(False)
         Me.OptionPanel6.ResumeLayout(False)
+        Me.OptionGroup5.ResumeLayout(False)
         Me.OptionPanel5.ResumeLayout(False)
         Me.OptionPanel4.ResumeLayout(False)
+        Me.OptionGroup4.ResumeLayout(False)
         Me.OptionPage3.ResumeLayout(False)
         Me.OptionTabs1.ResumeLayout(False)
         Me.OptionPanel3.ResumeLayout(False)
+        Me.OptionGroup3.ResumeLayout(False)
         Me.OptionPage2.ResumeLayout(False)
         Me.OptionPanel2.ResumeLayout(False)
         Me.OptionGroup2.ResumeLayout(False)
         Me.OptionPanel1.ResumeLayout(False)
+        Me.OptionGroup1.ResumeLayout(False)
         Me.OptionPage1.ResumeLayout(False)
         Me.Panel6.ResumeLayout(False)
+        Me.GroupBox5.ResumeLayout(False)
         Me.Panel5.ResumeLayout(False)
         Me.Panel4.ResumeLayout(False)
+        Me.GroupBox4.ResumeLayout(False)
         Me.TabPage3.ResumeLayout(False)
         Me.TabControl1.ResumeLayout(False)
         Me.Panel3.ResumeLayout(False)
+        Me.GroupBox3.ResumeLayout(False)
         Me.TabPage2.ResumeLayout(False)
         Me.Panel2.ResumeLayout(False)
         Me.GroupBox2.ResumeLayout(False)
         Me.Panel1.ResumeLayout(False)
+        Me.GroupBox1.ResumeLayout(False)
         Me.TabPage1.ResumeLayout(False)
         Me.Section7.ResumeLayout(False)
+        Me.Group6.ResumeLayout(False)
         Me.Section6.ResumeLayout(False)
         Me.Section5.ResumeLayout(False)
+        Me.Group5.ResumeLayout(False)
         Me.Page3.ResumeLayout(False)
         Me.Tabs.ResumeLayout(False)
         Me.Section4.ResumeLayout(False)
+        Me.Group4.ResumeLayout(False)
         Me.Page2.ResumeLayout(False)
         Me.Section3.ResumeLayout(False)
+        Me.Group3.ResumeLayout(False)
         Me.Section2.ResumeLayout(False)
+        Me.Group2.ResumeLayout(False)
         Me.DefaultPage.ResumeLayout(False)
         Me.Section1.ResumeLayout(False)
+        Me.Group1.ResumeLayout(False)
         Me.ExportPanel.ResumeLayout(False)
         Me.KeyboardPanel.ResumeLayout(False)
+        Me.KeyboardGroup.ResumeLayout(False)
         Me.InputTab.ResumeLayout(False)
         Me.DetailTabs.ResumeLayout(False)
         Me.LocaleGroup.ResumeLayout(False)
+        Me.TimeGroup.ResumeLayout(False)
         Me.ColorPanel.ResumeLayout(False)
+        Me.ColorGroup.ResumeLayout(False)
         Me.CacheTab.ResumeLayout(False)
         Me.CacheOptionsPanel.ResumeLayout(False)
+        Me.ProxyGroup2.ResumeLayout(False)
         Me.ProxyPanel2.ResumeLayout(False)
         Me.NetworkPanel.ResumeLayout(False)
+        Me.NetworkGroup.ResumeLayout(False)
         Me.OutputPanel.ResumeLayout(False)
+        Me.OutputGroup.ResumeLayout(False)
         Me.ReportTab.ResumeLayout(False)
         Me.MainTabs2.ResumeLayout(False)
         Me.ArchiveTab.ResumeLayout(False)
         Me.ThemePanel.ResumeLayout(False)
+        Me.ThemeGroup.ResumeLayout(False)
         Me.CachePanel.ResumeLayout(False)
+        Me.CacheGroup.ResumeLayout(False)
         Me.LogPanel.ResumeLayout(False)
+        Me.LogGroup.ResumeLayout(False)
         Me.LoggingTab.ResumeLayout(False)
         Me.StoragePanel.ResumeLayout(False)
+        Me.StorageGroup.ResumeLayout(False)
         Me.KeywordPanel.ResumeLayout(False)
         Me.AuthPanel.ResumeLayout(False)
+        Me.AuthGroup.ResumeLayout(False)
         Me.ProxyPanel.ResumeLayout(False)
+        Me.ProxyGroup.ResumeLayout(False)
         Me.NetworkTab.ResumeLayout(False)
         Me.AdvancedTabs.ResumeLayout(False)
         Me.GeneralTab.ResumeLayout(False)
         Me.MainTabs.ResumeLayout(False)
         Me.ConnectionPanel.ResumeLayout(False)
+        Me.ConnectionGroup.ResumeLayout(False)
         Me.HeaderPanel.ResumeLayout(False)
+        Me.DetailsGroup.ResumeLayout(False)
         Me.ListGroup.ResumeLayout(False)
+        Me.FooterGroup.ResumeLayout(False)
+        Me.HeaderGroup.ResumeLayout(False)
         Me.panel36.ResumeLayout(False)
+        Me.groupBox35.ResumeLayout(False)
         Me.panel35.ResumeLayout(False)
+        Me.groupBox34.ResumeLayout(False)
         Me.panel34.ResumeLayout(False)
         Me.panel24.ResumeLayout(False)
         Me.groupBox15.ResumeLayout(False)

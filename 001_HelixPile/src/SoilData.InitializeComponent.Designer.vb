@@ -857,6 +857,24 @@ Partial Class SoilData
         Me.BondTabPage.SuspendLayout()
         Me.MainTabs.SuspendLayout()
         Me.TabPageFour.SuspendLayout()
+        Me.GroupBox2.SuspendLayout()
+        Me.GroupBox3.SuspendLayout()
+        Me.ConditionGroup.SuspendLayout()
+        Me.CalibrationGroup.SuspendLayout()
+        Me.ButtonSectionA.SuspendLayout()
+        Me.GroupBox7.SuspendLayout()
+        Me.EstimateSection.SuspendLayout()
+        Me.DrainageGroup.SuspendLayout()
+        Me.CoreGroup.SuspendLayout()
+        Me.KoNcGroup.SuspendLayout()
+        Me.KpGroup.SuspendLayout()
+        Me.GroupBox13.SuspendLayout()
+        Me.EurSection.SuspendLayout()
+        Me.AtmSection.SuspendLayout()
+        Me.GroupBox16.SuspendLayout()
+        Me.BoundaryGroup.SuspendLayout()
+        Me.GroupBox18.SuspendLayout()
+        Me.GroupBox19.SuspendLayout()
         Me.GroupBox20.SuspendLayout()
         Me.DescribeGroup.SuspendLayout()
         Me.ClayGroup.SuspendLayout()
@@ -866,9 +884,13 @@ Partial Class SoilData
         Me.LimitGroup.SuspendLayout()
         Me.FirstTab.SuspendLayout()
         Me.RightPanel.SuspendLayout()
+        Me.ResultsGroup.SuspendLayout()
+        Me.InputGroup.SuspendLayout()
         Me.ContentPanel.SuspendLayout()
+        Me.OptionsGroup.SuspendLayout()
         Me.LimitsGroup.SuspendLayout()
         Me.SecondTab.SuspendLayout()
+        Me.ModelGroup.SuspendLayout()
         Me.MaterialGroup.SuspendLayout()
         Me.RadioGroupOne.SuspendLayout()
         Me.RadioGroupTwo.SuspendLayout()
@@ -877,6 +899,7 @@ Partial Class SoilData
         Me.BottomPanel.SuspendLayout()
         Me.ContentPanel2.SuspendLayout()
         Me.JointsGroupBox.SuspendLayout()
+        Me.BearingGroupBox.SuspendLayout()
         Me.BearingPanel.SuspendLayout()
         Me.WellGradedGroupBox.SuspendLayout()
         Me.RatioPanel.SuspendLayout()
@@ -885,8 +908,17 @@ Partial Class SoilData
         Me.BottomFooterPanel.SuspendLayout()
         Me.EditSection.SuspendLayout()
         Me.KaKpPanel.SuspendLayout()
+        Me.OcrSection.SuspendLayout()
+        Me.ParameterSection1.SuspendLayout()
+        Me.ParameterSection2.SuspendLayout()
+        Me.ParameterSection3.SuspendLayout()
+        Me.ParameterSection4.SuspendLayout()
+        Me.ParameterSection5.SuspendLayout()
+        Me.ParameterSection6.SuspendLayout()
+        Me.ParameterSection7.SuspendLayout()
         Me.PermeabilityGroup.SuspendLayout()
         Me.PlGroup.SuspendLayout()
+        Me.SptGroup.SuspendLayout()
         Me.StiffnessSection.SuspendLayout()
         Me.TBP_SandN.SuspendLayout()
         CType(Me.NsptTrackBar, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -1052,7 +1084,7 @@ Partial Class SoilData
         Me.SoilTabs.Controls.Add(Me.ClassificationTab)
         Me.SoilTabs.Location = New System.Drawing.Point(8, 232)
         Me.SoilTabs.Name = "SoilTabs"
-        Me.SoilTabs.Size = New System.Drawing.Size(830, 3922)
+        Me.SoilTabs.Size = New System.Drawing.Size(1098, 3482)
         '
         'GeneralTab
         '
@@ -1113,7 +1145,7 @@ Partial Class SoilData
         Me.ClassificationTab.Controls.Add(Me.MainTabControl)
         Me.ClassificationTab.Location = New System.Drawing.Point(4, 22)
         Me.ClassificationTab.Name = "ClassificationTab"
-        Me.ClassificationTab.Size = New System.Drawing.Size(822, 3892)
+        Me.ClassificationTab.Size = New System.Drawing.Size(1090, 3452)
         Me.ClassificationTab.AutoScroll = True
         Me.ClassificationTab.Text = "Classification"
         '
@@ -1604,7 +1636,7 @@ Partial Class SoilData
         Me.MainTabControl.Controls.Add(Me.BondTabPage)
         Me.MainTabControl.Location = New System.Drawing.Point(8, 484)
         Me.MainTabControl.Name = "MainTabControl"
-        Me.MainTabControl.Size = New System.Drawing.Size(806, 3400)
+        Me.MainTabControl.Size = New System.Drawing.Size(1074, 2960)
         '
         'FirstTabPage
         '
@@ -2014,7 +2046,7 @@ Partial Class SoilData
         Me.BondTabPage.Controls.Add(Me.MainTabs)
         Me.BondTabPage.Location = New System.Drawing.Point(4, 22)
         Me.BondTabPage.Name = "BondTabPage"
-        Me.BondTabPage.Size = New System.Drawing.Size(798, 3370)
+        Me.BondTabPage.Size = New System.Drawing.Size(1066, 2930)
         Me.BondTabPage.AutoScroll = True
         Me.BondTabPage.Text = "Bond"
         '
@@ -2575,7 +2607,7 @@ Partial Class SoilData
         Me.MainTabs.Controls.Add(Me.TBP_SandN)
         Me.MainTabs.Location = New System.Drawing.Point(8, 236)
         Me.MainTabs.Name = "MainTabs"
-        Me.MainTabs.Size = New System.Drawing.Size(782, 3126)
+        Me.MainTabs.Size = New System.Drawing.Size(1050, 2686)
         '
         'TabPageOne
         '
@@ -2640,30 +2672,12 @@ Partial Class SoilData
         Me.TabPageFour.Controls.Add(Me.DetailPanel)
         Me.TabPageFour.Controls.Add(Me.FooterPanel)
         Me.TabPageFour.Controls.Add(Me.GroupBox2)
-        Me.TabPageFour.Controls.Add(Me.GroupBox3)
-        Me.TabPageFour.Controls.Add(Me.ConditionGroup)
-        Me.TabPageFour.Controls.Add(Me.CalibrationGroup)
-        Me.TabPageFour.Controls.Add(Me.ButtonSectionA)
-        Me.TabPageFour.Controls.Add(Me.GroupBox7)
-        Me.TabPageFour.Controls.Add(Me.EstimateSection)
-        Me.TabPageFour.Controls.Add(Me.DrainageGroup)
-        Me.TabPageFour.Controls.Add(Me.CoreGroup)
-        Me.TabPageFour.Controls.Add(Me.KoNcGroup)
-        Me.TabPageFour.Controls.Add(Me.KpGroup)
-        Me.TabPageFour.Controls.Add(Me.GroupBox13)
-        Me.TabPageFour.Controls.Add(Me.EurSection)
-        Me.TabPageFour.Controls.Add(Me.AtmSection)
-        Me.TabPageFour.Controls.Add(Me.GroupBox16)
-        Me.TabPageFour.Controls.Add(Me.BoundaryGroup)
-        Me.TabPageFour.Controls.Add(Me.GroupBox18)
-        Me.TabPageFour.Controls.Add(Me.GroupBox19)
-        Me.TabPageFour.Controls.Add(Me.GroupBox20)
         Me.TabPageFour.Controls.Add(Me.DescribeGroup)
         Me.TabPageFour.Controls.Add(Me.ClayGroup)
         Me.TabPageFour.Controls.Add(Me.NailsGroup)
         Me.TabPageFour.Location = New System.Drawing.Point(4, 22)
         Me.TabPageFour.Name = "TabPageFour"
-        Me.TabPageFour.Size = New System.Drawing.Size(754, 2172)
+        Me.TabPageFour.Size = New System.Drawing.Size(1042, 1452)
         Me.TabPageFour.AutoScroll = True
         Me.TabPageFour.Text = "Tab Page Four"
         '
@@ -2914,127 +2928,145 @@ Partial Class SoilData
         '
         'GroupBox2
         '
+        Me.GroupBox2.Controls.Add(Me.GroupBox3)
         Me.GroupBox2.Location = New System.Drawing.Point(8, 656)
         Me.GroupBox2.Name = "GroupBox2"
-        Me.GroupBox2.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox2.Size = New System.Drawing.Size(1026, 584)
         Me.GroupBox2.Text = "2"
         '
         'GroupBox3
         '
-        Me.GroupBox3.Location = New System.Drawing.Point(8, 724)
+        Me.GroupBox3.Controls.Add(Me.ConditionGroup)
+        Me.GroupBox3.Location = New System.Drawing.Point(8, 20)
         Me.GroupBox3.Name = "GroupBox3"
-        Me.GroupBox3.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox3.Size = New System.Drawing.Size(1010, 556)
         Me.GroupBox3.Text = "3"
         '
         'ConditionGroup
         '
-        Me.ConditionGroup.Location = New System.Drawing.Point(8, 792)
+        Me.ConditionGroup.Controls.Add(Me.CalibrationGroup)
+        Me.ConditionGroup.Location = New System.Drawing.Point(8, 20)
         Me.ConditionGroup.Name = "ConditionGroup"
-        Me.ConditionGroup.Size = New System.Drawing.Size(120, 60)
+        Me.ConditionGroup.Size = New System.Drawing.Size(994, 528)
         Me.ConditionGroup.Text = "Condition"
         '
         'CalibrationGroup
         '
-        Me.CalibrationGroup.Location = New System.Drawing.Point(8, 860)
+        Me.CalibrationGroup.Controls.Add(Me.ButtonSectionA)
+        Me.CalibrationGroup.Location = New System.Drawing.Point(8, 20)
         Me.CalibrationGroup.Name = "CalibrationGroup"
-        Me.CalibrationGroup.Size = New System.Drawing.Size(120, 60)
+        Me.CalibrationGroup.Size = New System.Drawing.Size(978, 500)
         Me.CalibrationGroup.Text = "Calibration"
         '
         'ButtonSectionA
         '
-        Me.ButtonSectionA.Location = New System.Drawing.Point(8, 928)
+        Me.ButtonSectionA.Controls.Add(Me.GroupBox7)
+        Me.ButtonSectionA.Location = New System.Drawing.Point(8, 20)
         Me.ButtonSectionA.Name = "ButtonSectionA"
-        Me.ButtonSectionA.Size = New System.Drawing.Size(120, 60)
+        Me.ButtonSectionA.Size = New System.Drawing.Size(962, 472)
         Me.ButtonSectionA.Text = "Button Section A"
         '
         'GroupBox7
         '
-        Me.GroupBox7.Location = New System.Drawing.Point(8, 996)
+        Me.GroupBox7.Controls.Add(Me.EstimateSection)
+        Me.GroupBox7.Location = New System.Drawing.Point(8, 20)
         Me.GroupBox7.Name = "GroupBox7"
-        Me.GroupBox7.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox7.Size = New System.Drawing.Size(946, 444)
         Me.GroupBox7.Text = "7"
         '
         'EstimateSection
         '
-        Me.EstimateSection.Location = New System.Drawing.Point(8, 1064)
+        Me.EstimateSection.Controls.Add(Me.DrainageGroup)
+        Me.EstimateSection.Location = New System.Drawing.Point(8, 20)
         Me.EstimateSection.Name = "EstimateSection"
-        Me.EstimateSection.Size = New System.Drawing.Size(120, 60)
+        Me.EstimateSection.Size = New System.Drawing.Size(930, 416)
         Me.EstimateSection.Text = "Estimate Section"
         '
         'DrainageGroup
         '
-        Me.DrainageGroup.Location = New System.Drawing.Point(8, 1132)
+        Me.DrainageGroup.Controls.Add(Me.CoreGroup)
+        Me.DrainageGroup.Location = New System.Drawing.Point(8, 20)
         Me.DrainageGroup.Name = "DrainageGroup"
-        Me.DrainageGroup.Size = New System.Drawing.Size(120, 60)
+        Me.DrainageGroup.Size = New System.Drawing.Size(914, 388)
         Me.DrainageGroup.Text = "Drainage"
         '
         'CoreGroup
         '
-        Me.CoreGroup.Location = New System.Drawing.Point(8, 1200)
+        Me.CoreGroup.Controls.Add(Me.KoNcGroup)
+        Me.CoreGroup.Location = New System.Drawing.Point(8, 20)
         Me.CoreGroup.Name = "CoreGroup"
-        Me.CoreGroup.Size = New System.Drawing.Size(120, 60)
+        Me.CoreGroup.Size = New System.Drawing.Size(898, 360)
         Me.CoreGroup.Text = "Core"
         '
         'KoNcGroup
         '
-        Me.KoNcGroup.Location = New System.Drawing.Point(8, 1268)
+        Me.KoNcGroup.Controls.Add(Me.KpGroup)
+        Me.KoNcGroup.Location = New System.Drawing.Point(8, 20)
         Me.KoNcGroup.Name = "KoNcGroup"
-        Me.KoNcGroup.Size = New System.Drawing.Size(120, 60)
+        Me.KoNcGroup.Size = New System.Drawing.Size(882, 332)
         Me.KoNcGroup.Text = "Ko Nc"
         '
         'KpGroup
         '
-        Me.KpGroup.Location = New System.Drawing.Point(8, 1336)
+        Me.KpGroup.Controls.Add(Me.GroupBox13)
+        Me.KpGroup.Location = New System.Drawing.Point(8, 20)
         Me.KpGroup.Name = "KpGroup"
-        Me.KpGroup.Size = New System.Drawing.Size(120, 60)
+        Me.KpGroup.Size = New System.Drawing.Size(866, 304)
         '
         'GroupBox13
         '
-        Me.GroupBox13.Location = New System.Drawing.Point(8, 1404)
+        Me.GroupBox13.Controls.Add(Me.EurSection)
+        Me.GroupBox13.Location = New System.Drawing.Point(8, 20)
         Me.GroupBox13.Name = "GroupBox13"
-        Me.GroupBox13.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox13.Size = New System.Drawing.Size(850, 276)
         Me.GroupBox13.Text = "13"
         '
         'EurSection
         '
-        Me.EurSection.Location = New System.Drawing.Point(8, 1472)
+        Me.EurSection.Controls.Add(Me.AtmSection)
+        Me.EurSection.Location = New System.Drawing.Point(8, 20)
         Me.EurSection.Name = "EurSection"
-        Me.EurSection.Size = New System.Drawing.Size(120, 60)
+        Me.EurSection.Size = New System.Drawing.Size(834, 248)
         Me.EurSection.Text = "Eur Section"
         '
         'AtmSection
         '
-        Me.AtmSection.Location = New System.Drawing.Point(8, 1540)
+        Me.AtmSection.Controls.Add(Me.GroupBox16)
+        Me.AtmSection.Location = New System.Drawing.Point(8, 20)
         Me.AtmSection.Name = "AtmSection"
-        Me.AtmSection.Size = New System.Drawing.Size(120, 60)
+        Me.AtmSection.Size = New System.Drawing.Size(818, 220)
         Me.AtmSection.Text = "Atm Section"
         '
         'GroupBox16
         '
-        Me.GroupBox16.Location = New System.Drawing.Point(8, 1608)
+        Me.GroupBox16.Controls.Add(Me.BoundaryGroup)
+        Me.GroupBox16.Location = New System.Drawing.Point(8, 20)
         Me.GroupBox16.Name = "GroupBox16"
-        Me.GroupBox16.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox16.Size = New System.Drawing.Size(802, 192)
         Me.GroupBox16.Text = "16"
         '
         'BoundaryGroup
         '
-        Me.BoundaryGroup.Location = New System.Drawing.Point(8, 1676)
+        Me.BoundaryGroup.Controls.Add(Me.GroupBox18)
+        Me.BoundaryGroup.Location = New System.Drawing.Point(8, 20)
         Me.BoundaryGroup.Name = "BoundaryGroup"
-        Me.BoundaryGroup.Size = New System.Drawing.Size(120, 60)
+        Me.BoundaryGroup.Size = New System.Drawing.Size(786, 164)
         Me.BoundaryGroup.Text = "Boundary"
         '
         'GroupBox18
         '
-        Me.GroupBox18.Location = New System.Drawing.Point(8, 1744)
+        Me.GroupBox18.Controls.Add(Me.GroupBox19)
+        Me.GroupBox18.Location = New System.Drawing.Point(8, 20)
         Me.GroupBox18.Name = "GroupBox18"
-        Me.GroupBox18.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox18.Size = New System.Drawing.Size(770, 136)
         Me.GroupBox18.Text = "18"
         '
         'GroupBox19
         '
-        Me.GroupBox19.Location = New System.Drawing.Point(8, 1812)
+        Me.GroupBox19.Controls.Add(Me.GroupBox20)
+        Me.GroupBox19.Location = New System.Drawing.Point(8, 20)
         Me.GroupBox19.Name = "GroupBox19"
-        Me.GroupBox19.Size = New System.Drawing.Size(120, 60)
+        Me.GroupBox19.Size = New System.Drawing.Size(754, 108)
         Me.GroupBox19.Text = "19"
         '
         'GroupBox20
@@ -3047,7 +3079,7 @@ Partial Class SoilData
         Me.GroupBox20.Controls.Add(Me.ElegantButton32)
         Me.GroupBox20.Controls.Add(Me.HeaderLabel)
         Me.GroupBox20.Controls.Add(Me.DescribeTextBox)
-        Me.GroupBox20.Location = New System.Drawing.Point(8, 1880)
+        Me.GroupBox20.Location = New System.Drawing.Point(8, 20)
         Me.GroupBox20.Name = "GroupBox20"
         Me.GroupBox20.Size = New System.Drawing.Size(738, 80)
         Me.GroupBox20.Text = "20"
@@ -3138,7 +3170,7 @@ Partial Class SoilData
         Me.DescribeGroup.Controls.Add(Me.DescribeCaptionLabel)
         Me.DescribeGroup.Controls.Add(Me.KsnailsCaptionLabel)
         Me.DescribeGroup.Controls.Add(Me.FrameCaptionLabel)
-        Me.DescribeGroup.Location = New System.Drawing.Point(8, 1968)
+        Me.DescribeGroup.Location = New System.Drawing.Point(8, 1248)
         Me.DescribeGroup.Name = "DescribeGroup"
         Me.DescribeGroup.Size = New System.Drawing.Size(592, 60)
         Me.DescribeGroup.Text = "Describe"
@@ -3174,7 +3206,7 @@ Partial Class SoilData
         Me.ClayGroup.Controls.Add(Me.ClayEuRadio)
         Me.ClayGroup.Controls.Add(Me.ClayUsRadio)
         Me.ClayGroup.Controls.Add(Me.ClayCaptionLabel)
-        Me.ClayGroup.Location = New System.Drawing.Point(8, 2036)
+        Me.ClayGroup.Location = New System.Drawing.Point(8, 1316)
         Me.ClayGroup.Name = "ClayGroup"
         Me.ClayGroup.Size = New System.Drawing.Size(446, 60)
         Me.ClayGroup.Text = "Clay"
@@ -3207,7 +3239,7 @@ Partial Class SoilData
         Me.NailsGroup.Controls.Add(Me.BondNailsLabel)
         Me.NailsGroup.Controls.Add(Me.BondUnitLabel)
         Me.NailsGroup.Controls.Add(Me.BondValueLabel)
-        Me.NailsGroup.Location = New System.Drawing.Point(8, 2104)
+        Me.NailsGroup.Location = New System.Drawing.Point(8, 1384)
         Me.NailsGroup.Name = "NailsGroup"
         Me.NailsGroup.Size = New System.Drawing.Size(738, 60)
         Me.NailsGroup.Text = "Nails"
@@ -3615,13 +3647,10 @@ Partial Class SoilData
         Me.FirstTab.Controls.Add(Me.LeftPanel)
         Me.FirstTab.Controls.Add(Me.RightPanel)
         Me.FirstTab.Controls.Add(Me.ResultsGroup)
-        Me.FirstTab.Controls.Add(Me.InputGroup)
-        Me.FirstTab.Controls.Add(Me.ContentPanel)
         Me.FirstTab.Controls.Add(Me.OptionsGroup)
-        Me.FirstTab.Controls.Add(Me.LimitsGroup)
         Me.FirstTab.Location = New System.Drawing.Point(4, 22)
         Me.FirstTab.Name = "FirstTab"
-        Me.FirstTab.Size = New System.Drawing.Size(608, 516)
+        Me.FirstTab.Size = New System.Drawing.Size(624, 396)
         Me.FirstTab.AutoScroll = True
         Me.FirstTab.Text = "First"
         '
@@ -3659,22 +3688,24 @@ Partial Class SoilData
         '
         'ResultsGroup
         '
+        Me.ResultsGroup.Controls.Add(Me.InputGroup)
         Me.ResultsGroup.Location = New System.Drawing.Point(8, 176)
         Me.ResultsGroup.Name = "ResultsGroup"
-        Me.ResultsGroup.Size = New System.Drawing.Size(120, 60)
+        Me.ResultsGroup.Size = New System.Drawing.Size(186, 116)
         Me.ResultsGroup.Text = "Results"
         '
         'InputGroup
         '
-        Me.InputGroup.Location = New System.Drawing.Point(8, 244)
+        Me.InputGroup.Controls.Add(Me.ContentPanel)
+        Me.InputGroup.Location = New System.Drawing.Point(8, 20)
         Me.InputGroup.Name = "InputGroup"
-        Me.InputGroup.Size = New System.Drawing.Size(120, 60)
+        Me.InputGroup.Size = New System.Drawing.Size(170, 88)
         Me.InputGroup.Text = "Input"
         '
         'ContentPanel
         '
         Me.ContentPanel.Controls.Add(Me.DeleteAllButton)
-        Me.ContentPanel.Location = New System.Drawing.Point(8, 312)
+        Me.ContentPanel.Location = New System.Drawing.Point(8, 20)
         Me.ContentPanel.Name = "ContentPanel"
         Me.ContentPanel.Size = New System.Drawing.Size(154, 60)
         '
@@ -3687,9 +3718,10 @@ Partial Class SoilData
         '
         'OptionsGroup
         '
-        Me.OptionsGroup.Location = New System.Drawing.Point(8, 380)
+        Me.OptionsGroup.Controls.Add(Me.LimitsGroup)
+        Me.OptionsGroup.Location = New System.Drawing.Point(8, 300)
         Me.OptionsGroup.Name = "OptionsGroup"
-        Me.OptionsGroup.Size = New System.Drawing.Size(120, 60)
+        Me.OptionsGroup.Size = New System.Drawing.Size(608, 88)
         Me.OptionsGroup.Text = "Options"
         '
         'LimitsGroup
@@ -3698,7 +3730,7 @@ Partial Class SoilData
         Me.LimitsGroup.Controls.Add(Me.ErfLabel)
         Me.LimitsGroup.Controls.Add(Me.RfTextBox)
         Me.LimitsGroup.Controls.Add(Me.RfLabel)
-        Me.LimitsGroup.Location = New System.Drawing.Point(8, 448)
+        Me.LimitsGroup.Location = New System.Drawing.Point(8, 20)
         Me.LimitsGroup.Name = "LimitsGroup"
         Me.LimitsGroup.Size = New System.Drawing.Size(592, 60)
         Me.LimitsGroup.Text = "Limits"
@@ -3732,7 +3764,6 @@ Partial Class SoilData
         'SecondTab
         '
         Me.SecondTab.Controls.Add(Me.ModelGroup)
-        Me.SecondTab.Controls.Add(Me.MaterialGroup)
         Me.SecondTab.Controls.Add(Me.RadioGroupOne)
         Me.SecondTab.Controls.Add(Me.RadioGroupTwo)
         Me.SecondTab.Controls.Add(Me.RadioGroupThree)
@@ -3743,7 +3774,6 @@ Partial Class SoilData
         Me.SecondTab.Controls.Add(Me.ContentPanel2)
         Me.SecondTab.Controls.Add(Me.JointsGroupBox)
         Me.SecondTab.Controls.Add(Me.BearingGroupBox)
-        Me.SecondTab.Controls.Add(Me.BearingPanel)
         Me.SecondTab.Controls.Add(Me.WellGradedGroupBox)
         Me.SecondTab.Controls.Add(Me.RatioPanel)
         Me.SecondTab.Controls.Add(Me.StrainPanel)
@@ -3754,35 +3784,27 @@ Partial Class SoilData
         Me.SecondTab.Controls.Add(Me.EditSection)
         Me.SecondTab.Controls.Add(Me.KaKpPanel)
         Me.SecondTab.Controls.Add(Me.OcrSection)
-        Me.SecondTab.Controls.Add(Me.ParameterSection1)
-        Me.SecondTab.Controls.Add(Me.ParameterSection2)
-        Me.SecondTab.Controls.Add(Me.ParameterSection3)
-        Me.SecondTab.Controls.Add(Me.ParameterSection4)
-        Me.SecondTab.Controls.Add(Me.ParameterSection5)
-        Me.SecondTab.Controls.Add(Me.ParameterSection6)
-        Me.SecondTab.Controls.Add(Me.ParameterSection7)
-        Me.SecondTab.Controls.Add(Me.PermeabilityGroup)
         Me.SecondTab.Controls.Add(Me.PlGroup)
         Me.SecondTab.Controls.Add(Me.SptGroup)
-        Me.SecondTab.Controls.Add(Me.StiffnessSection)
         Me.SecondTab.Location = New System.Drawing.Point(4, 22)
         Me.SecondTab.Name = "SecondTab"
-        Me.SecondTab.Size = New System.Drawing.Size(774, 3096)
+        Me.SecondTab.Size = New System.Drawing.Size(774, 2656)
         Me.SecondTab.AutoScroll = True
         Me.SecondTab.Text = "Second"
         '
         'ModelGroup
         '
+        Me.ModelGroup.Controls.Add(Me.MaterialGroup)
         Me.ModelGroup.Location = New System.Drawing.Point(8, 8)
         Me.ModelGroup.Name = "ModelGroup"
-        Me.ModelGroup.Size = New System.Drawing.Size(120, 60)
+        Me.ModelGroup.Size = New System.Drawing.Size(316, 88)
         Me.ModelGroup.Text = "Model"
         '
         'MaterialGroup
         '
         Me.MaterialGroup.Controls.Add(Me.PyModelRadioOne)
         Me.MaterialGroup.Controls.Add(Me.PyModelRadioTwo)
-        Me.MaterialGroup.Location = New System.Drawing.Point(8, 76)
+        Me.MaterialGroup.Location = New System.Drawing.Point(8, 20)
         Me.MaterialGroup.Name = "MaterialGroup"
         Me.MaterialGroup.Size = New System.Drawing.Size(300, 60)
         Me.MaterialGroup.Text = "Material"
@@ -3805,7 +3827,7 @@ Partial Class SoilData
         '
         Me.RadioGroupOne.Controls.Add(Me.RadioThree)
         Me.RadioGroupOne.Controls.Add(Me.RadioFour)
-        Me.RadioGroupOne.Location = New System.Drawing.Point(8, 144)
+        Me.RadioGroupOne.Location = New System.Drawing.Point(8, 104)
         Me.RadioGroupOne.Name = "RadioGroupOne"
         Me.RadioGroupOne.Size = New System.Drawing.Size(300, 60)
         Me.RadioGroupOne.Text = "Radio Group One"
@@ -3827,7 +3849,7 @@ Partial Class SoilData
         'RadioGroupTwo
         '
         Me.RadioGroupTwo.Controls.Add(Me.RadioFive)
-        Me.RadioGroupTwo.Location = New System.Drawing.Point(8, 212)
+        Me.RadioGroupTwo.Location = New System.Drawing.Point(8, 172)
         Me.RadioGroupTwo.Name = "RadioGroupTwo"
         Me.RadioGroupTwo.Size = New System.Drawing.Size(154, 60)
         Me.RadioGroupTwo.Text = "Radio Group Two"
@@ -3843,7 +3865,7 @@ Partial Class SoilData
         '
         Me.RadioGroupThree.Controls.Add(Me.RadioSix)
         Me.RadioGroupThree.Controls.Add(Me.RadioSeven)
-        Me.RadioGroupThree.Location = New System.Drawing.Point(8, 280)
+        Me.RadioGroupThree.Location = New System.Drawing.Point(8, 240)
         Me.RadioGroupThree.Name = "RadioGroupThree"
         Me.RadioGroupThree.Size = New System.Drawing.Size(300, 60)
         Me.RadioGroupThree.Text = "Radio Group Three"
@@ -3869,7 +3891,7 @@ Partial Class SoilData
         Me.RadioGroupFour.Controls.Add(Me.RockUseCheckBox)
         Me.RadioGroupFour.Controls.Add(Me.RockUseLabel)
         Me.RadioGroupFour.Controls.Add(Me.RockQuTextBox)
-        Me.RadioGroupFour.Location = New System.Drawing.Point(8, 348)
+        Me.RadioGroupFour.Location = New System.Drawing.Point(8, 308)
         Me.RadioGroupFour.Name = "RadioGroupFour"
         Me.RadioGroupFour.Size = New System.Drawing.Size(738, 60)
         Me.RadioGroupFour.Text = "Radio Group Four"
@@ -3909,13 +3931,13 @@ Partial Class SoilData
         '
         'TopPanel
         '
-        Me.TopPanel.Location = New System.Drawing.Point(8, 416)
+        Me.TopPanel.Location = New System.Drawing.Point(8, 376)
         Me.TopPanel.Name = "TopPanel"
         Me.TopPanel.Size = New System.Drawing.Size(120, 60)
         '
         'MiddlePanel
         '
-        Me.MiddlePanel.Location = New System.Drawing.Point(8, 484)
+        Me.MiddlePanel.Location = New System.Drawing.Point(8, 444)
         Me.MiddlePanel.Name = "MiddlePanel"
         Me.MiddlePanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -3927,7 +3949,7 @@ Partial Class SoilData
         Me.BottomPanel.Controls.Add(Me.RqdLabel)
         Me.BottomPanel.Controls.Add(Me.EstE50Button)
         Me.BottomPanel.Controls.Add(Me.EstKreeseButton)
-        Me.BottomPanel.Location = New System.Drawing.Point(8, 552)
+        Me.BottomPanel.Location = New System.Drawing.Point(8, 512)
         Me.BottomPanel.Name = "BottomPanel"
         Me.BottomPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -4039,7 +4061,7 @@ Partial Class SoilData
         'ContentPanel2
         '
         Me.ContentPanel2.Controls.Add(Me.JointsOpenCheckBox)
-        Me.ContentPanel2.Location = New System.Drawing.Point(8, 628)
+        Me.ContentPanel2.Location = New System.Drawing.Point(8, 588)
         Me.ContentPanel2.Name = "ContentPanel2"
         Me.ContentPanel2.Size = New System.Drawing.Size(154, 60)
         '
@@ -4056,7 +4078,7 @@ Partial Class SoilData
         Me.JointsGroupBox.Controls.Add(Me.QBearingUltLabel)
         Me.JointsGroupBox.Controls.Add(Me.QBearingUnitLabel)
         Me.JointsGroupBox.Controls.Add(Me.QBearingValueLabel)
-        Me.JointsGroupBox.Location = New System.Drawing.Point(8, 696)
+        Me.JointsGroupBox.Location = New System.Drawing.Point(8, 656)
         Me.JointsGroupBox.Name = "JointsGroupBox"
         Me.JointsGroupBox.Size = New System.Drawing.Size(592, 60)
         Me.JointsGroupBox.Text = "Joints"
@@ -4089,9 +4111,10 @@ Partial Class SoilData
         '
         'BearingGroupBox
         '
-        Me.BearingGroupBox.Location = New System.Drawing.Point(8, 764)
+        Me.BearingGroupBox.Controls.Add(Me.BearingPanel)
+        Me.BearingGroupBox.Location = New System.Drawing.Point(8, 724)
         Me.BearingGroupBox.Name = "BearingGroupBox"
-        Me.BearingGroupBox.Size = New System.Drawing.Size(120, 60)
+        Me.BearingGroupBox.Size = New System.Drawing.Size(754, 96)
         Me.BearingGroupBox.Text = "Bearing"
         '
         'BearingPanel
@@ -4106,7 +4129,7 @@ Partial Class SoilData
         Me.BearingPanel.Controls.Add(Me.WellGradedUnitLabel)
         Me.BearingPanel.Controls.Add(Me.UseSuSveCheckBox)
         Me.BearingPanel.Controls.Add(Me.EstNocrButton)
-        Me.BearingPanel.Location = New System.Drawing.Point(8, 832)
+        Me.BearingPanel.Location = New System.Drawing.Point(8, 20)
         Me.BearingPanel.Name = "BearingPanel"
         Me.BearingPanel.Size = New System.Drawing.Size(738, 68)
         '
@@ -4191,7 +4214,7 @@ Partial Class SoilData
         Me.WellGradedGroupBox.Controls.Add(Me.PercentFinesUnitLabel)
         Me.WellGradedGroupBox.Controls.Add(Me.PercentFinesTextBox)
         Me.WellGradedGroupBox.Controls.Add(Me.RatioEsideLabel)
-        Me.WellGradedGroupBox.Location = New System.Drawing.Point(8, 908)
+        Me.WellGradedGroupBox.Location = New System.Drawing.Point(8, 828)
         Me.WellGradedGroupBox.Name = "WellGradedGroupBox"
         Me.WellGradedGroupBox.Size = New System.Drawing.Size(738, 80)
         Me.WellGradedGroupBox.Text = "Well Graded"
@@ -4240,7 +4263,7 @@ Partial Class SoilData
         '
         Me.RatioPanel.Controls.Add(Me.RatioEsideRockLabel)
         Me.RatioPanel.Controls.Add(Me.RatioEsideRockTextBox)
-        Me.RatioPanel.Location = New System.Drawing.Point(8, 996)
+        Me.RatioPanel.Location = New System.Drawing.Point(8, 916)
         Me.RatioPanel.Name = "RatioPanel"
         Me.RatioPanel.Size = New System.Drawing.Size(300, 60)
         '
@@ -4259,7 +4282,7 @@ Partial Class SoilData
         '
         'StrainPanel
         '
-        Me.StrainPanel.Location = New System.Drawing.Point(8, 1064)
+        Me.StrainPanel.Location = New System.Drawing.Point(8, 984)
         Me.StrainPanel.Name = "StrainPanel"
         Me.StrainPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -4298,7 +4321,7 @@ Partial Class SoilData
         Me.StrainSofteningGroupBox.Controls.Add(Me.InputBox05)
         Me.StrainSofteningGroupBox.Controls.Add(Me.ButteeCheckBox)
         Me.StrainSofteningGroupBox.Controls.Add(Me.AutoCheckBox)
-        Me.StrainSofteningGroupBox.Location = New System.Drawing.Point(8, 1132)
+        Me.StrainSofteningGroupBox.Location = New System.Drawing.Point(8, 1052)
         Me.StrainSofteningGroupBox.Name = "StrainSofteningGroupBox"
         Me.StrainSofteningGroupBox.Size = New System.Drawing.Size(738, 220)
         Me.StrainSofteningGroupBox.Text = "Strain Softening"
@@ -4567,7 +4590,7 @@ Partial Class SoilData
         Me.SoilGroupBox.Controls.Add(Me.FourthLabel)
         Me.SoilGroupBox.Controls.Add(Me.FifthLabel)
         Me.SoilGroupBox.Controls.Add(Me.Label102)
-        Me.SoilGroupBox.Location = New System.Drawing.Point(8, 1360)
+        Me.SoilGroupBox.Location = New System.Drawing.Point(8, 1280)
         Me.SoilGroupBox.Name = "SoilGroupBox"
         Me.SoilGroupBox.Size = New System.Drawing.Size(738, 304)
         Me.SoilGroupBox.Text = "Soil"
@@ -5143,7 +5166,7 @@ Partial Class SoilData
         Me.BottomFooterPanel.Controls.Add(Me.mud)
         Me.BottomFooterPanel.Controls.Add(Me.muc)
         Me.BottomFooterPanel.Controls.Add(Me.muf)
-        Me.BottomFooterPanel.Location = New System.Drawing.Point(8, 1672)
+        Me.BottomFooterPanel.Location = New System.Drawing.Point(8, 1592)
         Me.BottomFooterPanel.Name = "BottomFooterPanel"
         Me.BottomFooterPanel.Size = New System.Drawing.Size(758, 396)
         '
@@ -5680,7 +5703,7 @@ Partial Class SoilData
         '
         'CoefficientPanel
         '
-        Me.CoefficientPanel.Location = New System.Drawing.Point(8, 2076)
+        Me.CoefficientPanel.Location = New System.Drawing.Point(8, 1996)
         Me.CoefficientPanel.Name = "CoefficientPanel"
         Me.CoefficientPanel.Size = New System.Drawing.Size(120, 60)
         '
@@ -5708,7 +5731,7 @@ Partial Class SoilData
         '
         Me.EditSection.Controls.Add(Me.FFname)
         Me.EditSection.Controls.Add(Me.KaCvControl)
-        Me.EditSection.Location = New System.Drawing.Point(8, 2144)
+        Me.EditSection.Location = New System.Drawing.Point(8, 2064)
         Me.EditSection.Name = "EditSection"
         Me.EditSection.Size = New System.Drawing.Size(300, 60)
         Me.EditSection.Text = "Edit Section"
@@ -5756,7 +5779,7 @@ Partial Class SoilData
         Me.KaKpPanel.Controls.Add(Me.KpCvControl)
         Me.KaKpPanel.Controls.Add(Me.MolarityLabel)
         Me.KaKpPanel.Controls.Add(Me.OcrOption)
-        Me.KaKpPanel.Location = New System.Drawing.Point(8, 2212)
+        Me.KaKpPanel.Location = New System.Drawing.Point(8, 2132)
         Me.KaKpPanel.Name = "KaKpPanel"
         Me.KaKpPanel.Size = New System.Drawing.Size(592, 60)
         '
@@ -5793,9 +5816,10 @@ Partial Class SoilData
         '
         'OcrSection
         '
-        Me.OcrSection.Location = New System.Drawing.Point(8, 2280)
+        Me.OcrSection.Controls.Add(Me.ParameterSection1)
+        Me.OcrSection.Location = New System.Drawing.Point(8, 2200)
         Me.OcrSection.Name = "OcrSection"
-        Me.OcrSection.Size = New System.Drawing.Size(120, 60)
+        Me.OcrSection.Size = New System.Drawing.Size(282, 284)
         Me.OcrSection.Text = "Ocr Section"
         '
         'ParameterMenu1
@@ -5824,57 +5848,64 @@ Partial Class SoilData
         '
         'ParameterSection1
         '
-        Me.ParameterSection1.Location = New System.Drawing.Point(8, 2348)
+        Me.ParameterSection1.Controls.Add(Me.ParameterSection2)
+        Me.ParameterSection1.Location = New System.Drawing.Point(8, 20)
         Me.ParameterSection1.Name = "ParameterSection1"
-        Me.ParameterSection1.Size = New System.Drawing.Size(120, 60)
+        Me.ParameterSection1.Size = New System.Drawing.Size(266, 256)
         Me.ParameterSection1.Text = "Parameter Section1"
         '
         'ParameterSection2
         '
-        Me.ParameterSection2.Location = New System.Drawing.Point(8, 2416)
+        Me.ParameterSection2.Controls.Add(Me.ParameterSection3)
+        Me.ParameterSection2.Location = New System.Drawing.Point(8, 20)
         Me.ParameterSection2.Name = "ParameterSection2"
-        Me.ParameterSection2.Size = New System.Drawing.Size(120, 60)
+        Me.ParameterSection2.Size = New System.Drawing.Size(250, 228)
         Me.ParameterSection2.Text = "Parameter Section2"
         '
         'ParameterSection3
         '
-        Me.ParameterSection3.Location = New System.Drawing.Point(8, 2484)
+        Me.ParameterSection3.Controls.Add(Me.ParameterSection4)
+        Me.ParameterSection3.Location = New System.Drawing.Point(8, 20)
         Me.ParameterSection3.Name = "ParameterSection3"
-        Me.ParameterSection3.Size = New System.Drawing.Size(120, 60)
+        Me.ParameterSection3.Size = New System.Drawing.Size(234, 200)
         Me.ParameterSection3.Text = "Parameter Section3"
         '
         'ParameterSection4
         '
-        Me.ParameterSection4.Location = New System.Drawing.Point(8, 2552)
+        Me.ParameterSection4.Controls.Add(Me.ParameterSection5)
+        Me.ParameterSection4.Location = New System.Drawing.Point(8, 20)
         Me.ParameterSection4.Name = "ParameterSection4"
-        Me.ParameterSection4.Size = New System.Drawing.Size(120, 60)
+        Me.ParameterSection4.Size = New System.Drawing.Size(218, 172)
         Me.ParameterSection4.Text = "Parameter Section4"
         '
         'ParameterSection5
         '
-        Me.ParameterSection5.Location = New System.Drawing.Point(8, 2620)
+        Me.ParameterSection5.Controls.Add(Me.ParameterSection6)
+        Me.ParameterSection5.Location = New System.Drawing.Point(8, 20)
         Me.ParameterSection5.Name = "ParameterSection5"
-        Me.ParameterSection5.Size = New System.Drawing.Size(120, 60)
+        Me.ParameterSection5.Size = New System.Drawing.Size(202, 144)
         Me.ParameterSection5.Text = "Parameter Section5"
         '
         'ParameterSection6
         '
-        Me.ParameterSection6.Location = New System.Drawing.Point(8, 2688)
+        Me.ParameterSection6.Controls.Add(Me.ParameterSection7)
+        Me.ParameterSection6.Location = New System.Drawing.Point(8, 20)
         Me.ParameterSection6.Name = "ParameterSection6"
-        Me.ParameterSection6.Size = New System.Drawing.Size(120, 60)
+        Me.ParameterSection6.Size = New System.Drawing.Size(186, 116)
         Me.ParameterSection6.Text = "Parameter Section6"
         '
         'ParameterSection7
         '
-        Me.ParameterSection7.Location = New System.Drawing.Point(8, 2756)
+        Me.ParameterSection7.Controls.Add(Me.PermeabilityGroup)
+        Me.ParameterSection7.Location = New System.Drawing.Point(8, 20)
         Me.ParameterSection7.Name = "ParameterSection7"
-        Me.ParameterSection7.Size = New System.Drawing.Size(120, 60)
+        Me.ParameterSection7.Size = New System.Drawing.Size(170, 88)
         Me.ParameterSection7.Text = "Parameter Section7"
         '
         'PermeabilityGroup
         '
         Me.PermeabilityGroup.Controls.Add(Me.PileLengthTextBox)
-        Me.PermeabilityGroup.Location = New System.Drawing.Point(8, 2824)
+        Me.PermeabilityGroup.Location = New System.Drawing.Point(8, 20)
         Me.PermeabilityGroup.Name = "PermeabilityGroup"
         Me.PermeabilityGroup.Size = New System.Drawing.Size(154, 60)
         Me.PermeabilityGroup.Text = "Permeability"
@@ -5892,7 +5923,7 @@ Partial Class SoilData
         'PlGroup
         '
         Me.PlGroup.Controls.Add(Me.PressureControl)
-        Me.PlGroup.Location = New System.Drawing.Point(8, 2892)
+        Me.PlGroup.Location = New System.Drawing.Point(8, 2492)
         Me.PlGroup.Name = "PlGroup"
         Me.PlGroup.Size = New System.Drawing.Size(154, 60)
         Me.PlGroup.Text = "Pl"
@@ -5906,16 +5937,17 @@ Partial Class SoilData
         '
         'SptGroup
         '
-        Me.SptGroup.Location = New System.Drawing.Point(8, 2960)
+        Me.SptGroup.Controls.Add(Me.StiffnessSection)
+        Me.SptGroup.Location = New System.Drawing.Point(8, 2560)
         Me.SptGroup.Name = "SptGroup"
-        Me.SptGroup.Size = New System.Drawing.Size(120, 60)
+        Me.SptGroup.Size = New System.Drawing.Size(316, 88)
         Me.SptGroup.Text = "Spt"
         '
         'StiffnessSection
         '
         Me.StiffnessSection.Controls.Add(Me.StrainOption)
         Me.StiffnessSection.Controls.Add(Me.StressUnitLabel)
-        Me.StiffnessSection.Location = New System.Drawing.Point(8, 3028)
+        Me.StiffnessSection.Location = New System.Drawing.Point(8, 20)
         Me.StiffnessSection.Name = "StiffnessSection"
         Me.StiffnessSection.Size = New System.Drawing.Size(300, 60)
         Me.StiffnessSection.Text = "Stiffness Section"
@@ -5960,7 +5992,7 @@ Partial Class SoilData
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.AutoScroll = True
-        Me.ClientSize = New System.Drawing.Size(862, 700)
+        Me.ClientSize = New System.Drawing.Size(1000, 700)
         Me.Controls.Add(Me.PercentGravelCaption)
         Me.Controls.Add(Me.PercentSandCaption)
         Me.Controls.Add(Me.PercentGravelTextBox)
@@ -5981,8 +6013,17 @@ Partial Class SoilData
         Me.Name = "SoilData"
         Me.TBP_SandN.ResumeLayout(False)
         Me.StiffnessSection.ResumeLayout(False)
+        Me.SptGroup.ResumeLayout(False)
         Me.PlGroup.ResumeLayout(False)
         Me.PermeabilityGroup.ResumeLayout(False)
+        Me.ParameterSection7.ResumeLayout(False)
+        Me.ParameterSection6.ResumeLayout(False)
+        Me.ParameterSection5.ResumeLayout(False)
+        Me.ParameterSection4.ResumeLayout(False)
+        Me.ParameterSection3.ResumeLayout(False)
+        Me.ParameterSection2.ResumeLayout(False)
+        Me.ParameterSection1.ResumeLayout(False)
+        Me.OcrSection.ResumeLayout(False)
         Me.KaKpPanel.ResumeLayout(False)
         Me.EditSection.ResumeLayout(False)
         Me.BottomFooterPanel.ResumeLayout(False)
@@ -5991,6 +6032,7 @@ Partial Class SoilData
         Me.RatioPanel.ResumeLayout(False)
         Me.WellGradedGroupBox.ResumeLayout(False)
         Me.BearingPanel.ResumeLayout(False)
+        Me.BearingGroupBox.ResumeLayout(False)
         Me.JointsGroupBox.ResumeLayout(False)
         Me.ContentPanel2.ResumeLayout(False)
         Me.BottomPanel.ResumeLayout(False)
@@ -5999,9 +6041,13 @@ Partial Class SoilData
         Me.RadioGroupTwo.ResumeLayout(False)
         Me.RadioGroupOne.ResumeLayout(False)
         Me.MaterialGroup.ResumeLayout(False)
+        Me.ModelGroup.ResumeLayout(False)
         Me.SecondTab.ResumeLayout(False)
         Me.LimitsGroup.ResumeLayout(False)
+        Me.OptionsGroup.ResumeLayout(False)
         Me.ContentPanel.ResumeLayout(False)
+        Me.InputGroup.ResumeLayout(False)
+        Me.ResultsGroup.ResumeLayout(False)
         Me.RightPanel.ResumeLayout(False)
         Me.FirstTab.ResumeLayout(False)
         Me.LimitGroup.ResumeLayout(False)
@@ -6011,6 +6057,24 @@ Partial Class SoilData
         Me.ClayGroup.ResumeLayout(False)
         Me.DescribeGroup.ResumeLayout(False)
         Me.GroupBox20.ResumeLayout(False)
+        Me.GroupBox19.ResumeLayout(False)
+        Me.GroupBox18.ResumeLayout(False)
+        Me.BoundaryGroup.ResumeLayout(False)
+        Me.GroupBox16.ResumeLayout(False)
+        Me.AtmSection.ResumeLayout(False)
+        Me.EurSection.ResumeLayout(False)
+        Me.GroupBox13.ResumeLayout(False)
+        Me.KpGroup.ResumeLayout(False)
+        Me.KoNcGroup.ResumeLayout(False)
+        Me.CoreGroup.ResumeLayout(False)
+        Me.DrainageGroup.ResumeLayout(False)
+        Me.EstimateSection.ResumeLayout(False)
+        Me.GroupBox7.ResumeLayout(False)
+        Me.ButtonSectionA.ResumeLayout(False)
+        Me.CalibrationGroup.ResumeLayout(False)
+        Me.ConditionGroup.ResumeLayout(False)
+        Me.GroupBox3.ResumeLayout(False)
+        Me.GroupBox2.ResumeLayout(False)
         Me.TabPageFour.ResumeLayout(False)
         Me.MainTabs.ResumeLayout(False)
         Me.BondTabPage.ResumeLayout(False)
