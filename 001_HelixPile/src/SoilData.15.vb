@@ -170,7 +170,7 @@ Partial Public Class SoilData
             End If
         Catch : End Try
     End Sub
-    Private Sub XP94240FrancesoilNailsgravityToolStripMenuItem_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles BondXp94240MenuItem.Click
+    Private Sub XP94240FrancesoilNailsgravityToolStripMenuItem_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles FrancesoilMenuItem.Click
         Dim nr As Integer = 1
         Dim secure As String = "LDD: Pile Longitudinal Dimension [m]"
         Dim PileLength As Double

@@ -149,7 +149,7 @@ Partial Public Class SoilData
         End Try
     End Sub
 
-    Private Sub SandStandardOttawaX20GwToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles msq.Click, msr.Click, mss.Click, mst.Click, msu.Click, msv.Click, msw.Click, msx.Click, msy.Click, msz.Click, mta.Click, mtb.Click
+    Private Sub SandStandardOttawaX20GwToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles StandardMenuItem1.Click, StandardMenuItem2.Click, StandardMenuItem3.Click, StandardMenuItem4.Click, StandardMenuItem5.Click, StandardMenuItem6.Click, StandardMenuItem7.Click, StandardMenuItem8.Click, StandardMenuItem9.Click, StandardMenuItem10.Click, StandardMenuItem11.Click, StandardMenuItem12.Click
         Try
             Dim g As Double = CDbl(sender.Tag)
             'Selected Layer ***********
@@ -185,7 +185,7 @@ Partial Public Class SoilData
 
     End Sub
 
-    Private Sub MNU_SetC_Zero_Click(sender As Object, e As EventArgs) Handles mtd.Click
+    Private Sub MNU_SetC_Zero_Click(sender As Object, e As EventArgs) Handles ZeroSetMenuItem.Click
         Dim r As Integer = BinaryResources.GetInt(0)
         Try
             r = LayerListBox.SelectedIndex + BinaryResources.GetInt(0)

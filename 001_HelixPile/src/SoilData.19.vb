@@ -163,7 +163,7 @@ Partial Public Class SoilData
             InputErrors.SetError(a, ex.Message)
         End Try
     End Sub
-    Private Sub SinfrForUncementedSandsSiltsToolStripMenuItem_Click(a As Object, b As EventArgs) Handles SinfrForUncementedSandsSiltsToolStripMenuItem.Click
+    Private Sub SinfrForUncementedSandsSiltsToolStripMenuItem_Click(a As Object, b As EventArgs) Handles SinfrMenuItem.Click
         Dim so As Integer = LayerListBox.SelectedIndex + 1
         Dim F As Double = Math.Sin(_layers(so).FrictionAngle * Math.PI / 180)
         _layers(so).NormalisedOcr = Math.Round(F, 3)

@@ -13,7 +13,6 @@ Partial Class SoilData
     Friend WithEvents KaEstButton As System.Windows.Forms.Button
     Friend WithEvents N60CalcButton As System.Windows.Forms.Button
     Friend WithEvents N60CalcMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents BondXp94240MenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents BondFascicule62MenuItem1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents BondFascicule62MenuItem2 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents BondFascicule62MenuItem3 As System.Windows.Forms.ToolStripMenuItem
@@ -32,26 +31,12 @@ Partial Class SoilData
     Friend WithEvents Button1 As System.Windows.Forms.Button
     Friend WithEvents mrh As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mri As System.Windows.Forms.Button
-    Friend WithEvents msq As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents msr As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mss As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mst As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents msu As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents msv As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents msw As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents msx As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents msy As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents msz As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mta As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mtb As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mtq As System.Windows.Forms.Button
-    Friend WithEvents mtd As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents moe As System.Windows.Forms.CheckBox
     Friend WithEvents PlNspt2MenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PlNspt3MenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents EstPlFromSptButton As System.Windows.Forms.Button
     Friend WithEvents IsDrainedCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents SinfrForUncementedSandsSiltsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SuTextBox As System.Windows.Forms.TextBox
     Friend WithEvents FrTextBox As System.Windows.Forms.TextBox
     Friend WithEvents TXTEload As System.Windows.Forms.TextBox
@@ -744,7 +729,6 @@ Partial Class SoilData
         Me.KaEstButton = New System.Windows.Forms.Button()
         Me.N60CalcButton = New System.Windows.Forms.Button()
         Me.N60CalcMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.BondXp94240MenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.BondFascicule62MenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
         Me.BondFascicule62MenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
         Me.BondFascicule62MenuItem3 = New System.Windows.Forms.ToolStripMenuItem()
@@ -763,26 +747,12 @@ Partial Class SoilData
         Me.Button1 = New System.Windows.Forms.Button()
         Me.mrh = New System.Windows.Forms.ToolStripMenuItem()
         Me.mri = New System.Windows.Forms.Button()
-        Me.msq = New System.Windows.Forms.ToolStripMenuItem()
-        Me.msr = New System.Windows.Forms.ToolStripMenuItem()
-        Me.mss = New System.Windows.Forms.ToolStripMenuItem()
-        Me.mst = New System.Windows.Forms.ToolStripMenuItem()
-        Me.msu = New System.Windows.Forms.ToolStripMenuItem()
-        Me.msv = New System.Windows.Forms.ToolStripMenuItem()
-        Me.msw = New System.Windows.Forms.ToolStripMenuItem()
-        Me.msx = New System.Windows.Forms.ToolStripMenuItem()
-        Me.msy = New System.Windows.Forms.ToolStripMenuItem()
-        Me.msz = New System.Windows.Forms.ToolStripMenuItem()
-        Me.mta = New System.Windows.Forms.ToolStripMenuItem()
-        Me.mtb = New System.Windows.Forms.ToolStripMenuItem()
         Me.mtq = New System.Windows.Forms.Button()
-        Me.mtd = New System.Windows.Forms.ToolStripMenuItem()
         Me.moe = New System.Windows.Forms.CheckBox()
         Me.PlNspt2MenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.PlNspt3MenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.EstPlFromSptButton = New System.Windows.Forms.Button()
         Me.IsDrainedCheckBox = New System.Windows.Forms.CheckBox()
-        Me.SinfrForUncementedSandsSiltsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.SuTextBox = New System.Windows.Forms.TextBox()
         Me.FrTextBox = New System.Windows.Forms.TextBox()
         Me.TXTEload = New System.Windows.Forms.TextBox()
@@ -5172,7 +5142,7 @@ Partial Class SoilData
         '
         'ContextMenuStrip1
         '
-        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem1, Me.ToolStripMenuItem2, Me.FR2528NsptlamdaXSigmav05ToolStripMenuItem, Me.N60CalcMenuItem, Me.BondXp94240MenuItem, Me.BondFascicule62MenuItem1, Me.BondFascicule62MenuItem2, Me.BondFascicule62MenuItem3, Me.BondFascicule62MenuItem4, Me.SandLooseV04ToolStripMenuItem, Me.SandMediumToolStripMenuItem, Me.SandDenseToolStripMenuItem, Me.SandVeryDenseToolStripMenuItem, Me.Kx3KzToolStripMenuItem, Me.KxKzRatioToolStripMenuItem, Me.mrh, Me.msq, Me.msr, Me.mss, Me.mst, Me.msu, Me.msv, Me.msw, Me.msx, Me.msy, Me.msz, Me.mta, Me.mtb, Me.mtd, Me.PlNspt2MenuItem, Me.PlNspt3MenuItem, Me.SinfrForUncementedSandsSiltsToolStripMenuItem})
+        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem1, Me.ToolStripMenuItem2, Me.FR2528NsptlamdaXSigmav05ToolStripMenuItem, Me.N60CalcMenuItem, Me.BondFascicule62MenuItem1, Me.BondFascicule62MenuItem2, Me.BondFascicule62MenuItem3, Me.BondFascicule62MenuItem4, Me.SandLooseV04ToolStripMenuItem, Me.SandMediumToolStripMenuItem, Me.SandDenseToolStripMenuItem, Me.SandVeryDenseToolStripMenuItem, Me.Kx3KzToolStripMenuItem, Me.KxKzRatioToolStripMenuItem, Me.mrh, Me.PlNspt2MenuItem, Me.PlNspt3MenuItem})
         Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
         '
         'LayerListBox
@@ -5380,11 +5350,6 @@ Partial Class SoilData
         Me.N60CalcMenuItem.Name = "N60CalcMenuItem"
         Me.N60CalcMenuItem.Text = "N60 Calc"
         '
-        'BondXp94240MenuItem
-        '
-        Me.BondXp94240MenuItem.Name = "BondXp94240MenuItem"
-        Me.BondXp94240MenuItem.Text = "Bond Xp94240"
-        '
         'BondFascicule62MenuItem1
         '
         Me.BondFascicule62MenuItem1.Name = "BondFascicule62MenuItem1"
@@ -5489,77 +5454,12 @@ Partial Class SoilData
         Me.mri.Size = New System.Drawing.Size(140, 24)
         Me.mri.Text = "mri"
         '
-        'msq
-        '
-        Me.msq.Name = "msq"
-        Me.msq.Text = "msq"
-        '
-        'msr
-        '
-        Me.msr.Name = "msr"
-        Me.msr.Text = "msr"
-        '
-        'mss
-        '
-        Me.mss.Name = "mss"
-        Me.mss.Text = "mss"
-        '
-        'mst
-        '
-        Me.mst.Name = "mst"
-        Me.mst.Text = "mst"
-        '
-        'msu
-        '
-        Me.msu.Name = "msu"
-        Me.msu.Text = "msu"
-        '
-        'msv
-        '
-        Me.msv.Name = "msv"
-        Me.msv.Text = "msv"
-        '
-        'msw
-        '
-        Me.msw.Name = "msw"
-        Me.msw.Text = "msw"
-        '
-        'msx
-        '
-        Me.msx.Name = "msx"
-        Me.msx.Text = "msx"
-        '
-        'msy
-        '
-        Me.msy.Name = "msy"
-        Me.msy.Text = "msy"
-        '
-        'msz
-        '
-        Me.msz.Name = "msz"
-        Me.msz.Text = "msz"
-        '
-        'mta
-        '
-        Me.mta.Name = "mta"
-        Me.mta.Text = "mta"
-        '
-        'mtb
-        '
-        Me.mtb.Name = "mtb"
-        Me.mtb.Text = "mtb"
-        '
         'mtq
         '
         Me.mtq.Location = New System.Drawing.Point(446, 252)
         Me.mtq.Name = "mtq"
         Me.mtq.Size = New System.Drawing.Size(140, 24)
         Me.mtq.Text = "mtq"
-        '
-        'mtd
-        '
-        Me.mtd.Name = "mtd"
-        Me.mtd.Text = "mtd"
         '
         'moe
         '
@@ -5591,11 +5491,6 @@ Partial Class SoilData
         Me.IsDrainedCheckBox.Name = "IsDrainedCheckBox"
         Me.IsDrainedCheckBox.Size = New System.Drawing.Size(140, 24)
         Me.IsDrainedCheckBox.Text = "Is Drained"
-        '
-        'SinfrForUncementedSandsSiltsToolStripMenuItem
-        '
-        Me.SinfrForUncementedSandsSiltsToolStripMenuItem.Name = "SinfrForUncementedSandsSiltsToolStripMenuItem"
-        Me.SinfrForUncementedSandsSiltsToolStripMenuItem.Text = "Sinfr For Uncemented Sands Silts"
         '
         'SuTextBox
         '
