@@ -445,4 +445,16 @@ Partial Public Class FRM_ConcreteSectionsNew
         InputErrorProvider.SetError(a, "")
         ResetDetailedSection(SectionList.SelectedIndex)
     End Sub
+
+    ' Each button of the type drop-down gives the selected section the type number that
+    ' UpdateSectionImageOptions shows for it, then the form shows that section again.
+    Private Sub TypeButton_Click(sender As Object, e As EventArgs) Handles TypeRectButton.Click, TypeCircleButton.Click, TypeTeeButton.Click,
+        TypeAngleButton.Click, TypeChannelButton.Click, TypeIButton.Click, TypeBoxButton.Click, TypePipeButton.Click, TypeCustomButton.Click
+        Dim buttons() As Object = {TypeRectButton, TypeCircleButton, TypeTeeButton, TypeAngleButton, TypeChannelButton, TypeIButton, TypePipeButton, TypeBoxButton, TypeCustomButton}
+        Dim types() As Integer = {0, 1, 2, 3, 4, 7, 9, 8, 10}
+        Dim i As Integer = Math.Max(SectionList.SelectedIndex, 0)
+        _sections(i).Type = types(Array.IndexOf(buttons, sender))
+        UpdateMyWaleForm(_sections(i))
+        ResetDetailedSection(i)
+    End Sub
 End Class

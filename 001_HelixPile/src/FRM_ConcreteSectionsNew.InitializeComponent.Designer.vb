@@ -2092,6 +2092,16 @@ Partial Class FRM_ConcreteSectionsNew
         CType(Me.SteelBeamsGrid, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.DrawPictureBox, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.PrestressBarsGrid, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ActionPopupMenu.Items.Add(Me.TypeRectButton)
+        Me.ActionPopupMenu.Items.Add(Me.TypeCircleButton)
+        Me.ActionPopupMenu.Items.Add(Me.TypeTeeButton)
+        Me.ActionPopupMenu.Items.Add(Me.TypeAngleButton)
+        Me.ActionPopupMenu.Items.Add(Me.TypeChannelButton)
+        Me.ActionPopupMenu.Items.Add(Me.TypeIButton)
+        Me.ActionPopupMenu.Items.Add(Me.TypeBoxButton)
+        Me.ActionPopupMenu.Items.Add(Me.TypePipeButton)
+        Me.ActionPopupMenu.Items.Add(Me.TypeCustomButton)
+        Me.TypeDropDown.Popup = Me.ActionPopupMenu
         '
         'FRM_ConcreteSectionsNew
         '

@@ -1,7 +1,7 @@
 Partial Class FRM_ModSupport
 
-    Friend WithEvents SlaveNoButton1 As System.Windows.Forms.Button
-    Friend WithEvents SlaveNoButton2 As System.Windows.Forms.Button
+    Friend WithEvents SlaveNoButton1 As Elegant.Ui.CheckBox
+    Friend WithEvents SlaveNoButton2 As Elegant.Ui.CheckBox
     Friend WithEvents TXT_Lfree As System.Windows.Forms.TextBox
     Friend WithEvents ThermalTextBox As System.Windows.Forms.TextBox
     Friend WithEvents BTN_SupportType As System.Windows.Forms.Button
@@ -331,8 +331,8 @@ Partial Class FRM_ModSupport
         Me.NoteTitleLabel = New System.Windows.Forms.Label()
         Me.NoteDetailLabel = New System.Windows.Forms.Label()
         Me.NoteHintLabel = New System.Windows.Forms.Label()
-        Me.SlaveNoButton1 = New System.Windows.Forms.Button()
-        Me.SlaveNoButton2 = New System.Windows.Forms.Button()
+        Me.SlaveNoButton1 = New Elegant.Ui.CheckBox()
+        Me.SlaveNoButton2 = New Elegant.Ui.CheckBox()
         Me.TXT_Lfree = New System.Windows.Forms.TextBox()
         Me.ThermalTextBox = New System.Windows.Forms.TextBox()
         Me.BTN_SupportType = New System.Windows.Forms.Button()
@@ -2811,6 +2811,12 @@ Partial Class FRM_ModSupport
         Me.BaseReactionCombo.Items.AddRange(New Object() {"1", "2", "3"})
         CType(Me.DepthNumericUpDown, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.ModGrid, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.PinMenu.Items.Add(Me.PinButton)
+        Me.PinMenu.Items.Add(Me.FixButton)
+        Me.ModeDropDown.Popup = Me.PinMenu
+        Me.SlaveMenu.Items.Add(Me.SlaveNoButton1)
+        Me.SlaveMenu.Items.Add(Me.SlaveNoButton2)
+        Me.SlaveDropDown.Popup = Me.SlaveMenu
         '
         'FRM_ModSupport
         '

@@ -2329,6 +2329,7 @@ Partial Class FootingDesignForm
         CType(Me.SpringsGrid, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.PlainDataGrid, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.SlabStripGrid, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.SplitButton.Popup = Me.PopupMenu
         '
         'FootingDesignForm
         '
