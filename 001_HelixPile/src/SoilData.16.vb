@@ -188,7 +188,7 @@ Partial Public Class SoilData
         Me.ClaySoftContextMenu.Show(Me, X, Y)
     End Sub
 
-    Private Sub Kx3KzToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles Kx3KzToolStripMenuItem.Click, KxKzRatioToolStripMenuItem.Click
+    Private Sub Kx3KzToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExtraMenuItem1.Click, ExtraMenuItem2.Click
         Try
             Dim Kza = CDbl(Me.KyBox.Text)
             Dim kg = CDbl(sender.Tag)

@@ -26,8 +26,6 @@ Partial Class SoilData
     Friend WithEvents SandVeryDenseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Button8 As System.Windows.Forms.Button
     Friend WithEvents Button2 As System.Windows.Forms.Button
-    Friend WithEvents Kx3KzToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents KxKzRatioToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Button1 As System.Windows.Forms.Button
     Friend WithEvents mrh As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mri As System.Windows.Forms.Button
@@ -742,8 +740,6 @@ Partial Class SoilData
         Me.SandVeryDenseToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.Button8 = New System.Windows.Forms.Button()
         Me.Button2 = New System.Windows.Forms.Button()
-        Me.Kx3KzToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.KxKzRatioToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.Button1 = New System.Windows.Forms.Button()
         Me.mrh = New System.Windows.Forms.ToolStripMenuItem()
         Me.mri = New System.Windows.Forms.Button()
@@ -2368,14 +2364,17 @@ Partial Class SoilData
         '
         'KoNcMenu
         '
+        Me.KoNcMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.KoJackyMenuItem})
         Me.KoNcMenu.Name = "KoNcMenu"
         '
         'KpMenu
         '
+        Me.KpMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.KpEstGraphMenuItem, Me.KpEstRankineMenuItem, Me.KpEstCaquotMenuItem})
         Me.KpMenu.Name = "KpMenu"
         '
         'KaCvMenu
         '
+        Me.KaCvMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.KaEstRankineMenuItem, Me.KaEstGraphMenuItem})
         Me.KaCvMenu.Name = "KaCvMenu"
         '
         'NHammerTextBox
@@ -2386,15 +2385,17 @@ Partial Class SoilData
         '
         'LoadMenu
         '
+        Me.LoadMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.EFromNsptMenuItem, Me.EFromQcMenuItem, Me.E25NsptMpaMenuItem})
         Me.LoadMenu.Name = "LoadMenu"
         '
         'CurrencyMenu
         '
+        Me.CurrencyMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuItem43, Me.MenuItem44, Me.Eur3XEloadMenuItem})
         Me.CurrencyMenu.Name = "CurrencyMenu"
         '
         'AtmMenu
         '
-        Me.AtmMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ClaySoftV04MenuItem1, Me.ClaySoftV04MenuItem2, Me.ClaySoftV04MenuItem3, Me.ClaySoftV04MenuItem4, Me.ClaySoftV04MenuItem5})
+        Me.AtmMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AtmMenuItem, Me.EFromDrMenuItem})
         Me.AtmMenu.Name = "AtmMenu"
         '
         'ClaySoftV04MenuItem1
@@ -3103,7 +3104,7 @@ Partial Class SoilData
         '
         'ContextMenu
         '
-        Me.ContextMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuItem84, Me.MenuItem85, Me.PlNsptMenuItem, Me.FrancesoilMenuItem, Me.MainMenuItem})
+        Me.ContextMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuItem84, Me.MenuItem85, Me.FrancesoilMenuItem, Me.MainMenuItem})
         Me.ContextMenu.Name = "ContextMenu"
         '
         'MenuItem84
@@ -4823,7 +4824,7 @@ Partial Class SoilData
         '
         'SoilContextMenu
         '
-        Me.SoilContextMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.LooseSand05MenuItem, Me.MediumSand045MenuItem, Me.DenseSand040MenuItem, Me.LooseSandAndGravel045MenuItem, Me.KoJackyMenuItem, Me.KpEstGraphMenuItem, Me.KpEstRankineMenuItem, Me.KpEstCaquotMenuItem, Me.KaEstRankineMenuItem, Me.KaEstGraphMenuItem})
+        Me.SoilContextMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.LooseSand05MenuItem, Me.MediumSand045MenuItem, Me.DenseSand040MenuItem, Me.LooseSandAndGravel045MenuItem})
         Me.SoilContextMenu.Name = "SoilContextMenu"
         '
         'LooseSand05MenuItem
@@ -4943,7 +4944,7 @@ Partial Class SoilData
         '
         'ContextMenu14
         '
-        Me.ContextMenu14.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FromGraphsMenuItem, Me.Fhwa2003MenuItem, Me.MenuItem36, Me.MenuItem37, Me.MenuItem38, Me.MenuItem39, Me.EFromNsptMenuItem, Me.EFromQcMenuItem, Me.E25NsptMpaMenuItem, Me.MenuItem43, Me.MenuItem44, Me.Eur3XEloadMenuItem, Me.AtmMenuItem, Me.EFromDrMenuItem})
+        Me.ContextMenu14.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FromGraphsMenuItem, Me.Fhwa2003MenuItem, Me.MenuItem36, Me.MenuItem37, Me.MenuItem38, Me.MenuItem39})
         Me.ContextMenu14.Name = "ContextMenu14"
         '
         'FromGraphsMenuItem
@@ -5142,7 +5143,7 @@ Partial Class SoilData
         '
         'ContextMenuStrip1
         '
-        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem1, Me.ToolStripMenuItem2, Me.FR2528NsptlamdaXSigmav05ToolStripMenuItem, Me.N60CalcMenuItem, Me.BondFascicule62MenuItem1, Me.BondFascicule62MenuItem2, Me.BondFascicule62MenuItem3, Me.BondFascicule62MenuItem4, Me.SandLooseV04ToolStripMenuItem, Me.SandMediumToolStripMenuItem, Me.SandDenseToolStripMenuItem, Me.SandVeryDenseToolStripMenuItem, Me.Kx3KzToolStripMenuItem, Me.KxKzRatioToolStripMenuItem, Me.mrh, Me.PlNspt2MenuItem, Me.PlNspt3MenuItem})
+        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem1, Me.ToolStripMenuItem2, Me.mrh})
         Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
         '
         'LayerListBox
@@ -5425,16 +5426,6 @@ Partial Class SoilData
         Me.Button2.Size = New System.Drawing.Size(140, 24)
         Me.Button2.Text = "2"
         '
-        'Kx3KzToolStripMenuItem
-        '
-        Me.Kx3KzToolStripMenuItem.Name = "Kx3KzToolStripMenuItem"
-        Me.Kx3KzToolStripMenuItem.Text = "Kx3 Kz"
-        '
-        'KxKzRatioToolStripMenuItem
-        '
-        Me.KxKzRatioToolStripMenuItem.Name = "KxKzRatioToolStripMenuItem"
-        Me.KxKzRatioToolStripMenuItem.Text = "Kx Kz Ratio"
-        '
         'Button1
         '
         Me.Button1.Location = New System.Drawing.Point(154, 252)
@@ -5594,6 +5585,7 @@ Partial Class SoilData
         '
         'CNTM_FRestimate
         '
+        Me.CNTM_FRestimate.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FR2528NsptlamdaXSigmav05ToolStripMenuItem})
         Me.CNTM_FRestimate.Name = "CNTM_FRestimate"
         '
         'CoefficientPanel
@@ -5604,6 +5596,7 @@ Partial Class SoilData
         '
         'ContextMenuStrip138
         '
+        Me.ContextMenuStrip138.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.BondFascicule62MenuItem1, Me.BondFascicule62MenuItem2, Me.BondFascicule62MenuItem3, Me.BondFascicule62MenuItem4})
         Me.ContextMenuStrip138.Name = "ContextMenuStrip138"
         '
         'ContextMenuStrip139
@@ -5612,10 +5605,12 @@ Partial Class SoilData
         '
         'ContextMenuStrip139r
         '
+        Me.ContextMenuStrip139r.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SandLooseV04ToolStripMenuItem, Me.SandMediumToolStripMenuItem, Me.SandDenseToolStripMenuItem, Me.SandVeryDenseToolStripMenuItem})
         Me.ContextMenuStrip139r.Name = "ContextMenuStrip139r"
         '
         'ContextMenuStrip142
         '
+        Me.ContextMenuStrip142.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ClaySoftV04MenuItem1, Me.ClaySoftV04MenuItem2, Me.ClaySoftV04MenuItem3, Me.ClaySoftV04MenuItem4, Me.ClaySoftV04MenuItem5})
         Me.ContextMenuStrip142.Name = "ContextMenuStrip142"
         '
         'ContextMenuStrip22
@@ -5700,6 +5695,7 @@ Partial Class SoilData
         '
         'N60Menu
         '
+        Me.N60Menu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.N60CalcMenuItem})
         Me.N60Menu.Name = "N60Menu"
         '
         'OcrOption
@@ -5813,6 +5809,7 @@ Partial Class SoilData
         '
         'PlEstimateMenu
         '
+        Me.PlEstimateMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PlNsptMenuItem, Me.PlNspt2MenuItem, Me.PlNspt3MenuItem})
         Me.PlEstimateMenu.Name = "PlEstimateMenu"
         '
         'PlGroup
