@@ -8,16 +8,16 @@ Partial Public Class CptForm
 
     ' Lista degli elementi nel Listbox
 
-    Private Sub BTN_ImportGreg_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BTN_ImportGreg.Click
+    Private Sub BTN_ImportGreg_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ImportGregButton.Click
         CptOpenFileDialog.Filter = "Greg Drilling Record (*.vgf)|*.vgf"
         CptOpenFileDialog.ShowDialog()
     End Sub
-    Private Sub BTN_ACS_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BTN_ACS.Click
+    Private Sub BTN_ACS_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AcsButton.Click
         CptOpenFileDialog.Filter = "CPT file Description (*.cpt)|*.cpt"
         CptOpenFileDialog.ShowDialog()
     End Sub
 
-    Private Sub BTN_GEF_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BTN_GEF.Click
+    Private Sub BTN_GEF_Click(ByVal sender As Object, ByVal e As EventArgs) Handles GefButton.Click
         CptOpenFileDialog.Filter = "GEF Files (*.gef)|*.gef"
         CptOpenFileDialog.ShowDialog()
     End Sub
@@ -61,16 +61,16 @@ Partial Public Class CptForm
         End If
     End Sub
 
-    Private Sub BTN_ImportTab_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BTN_ImportTab.Click
+    Private Sub BTN_ImportTab_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ImportTabButton.Click
         CptOpenFileDialog.Filter = "CPT file" & Chr(42) & ".txt" & "|" & Chr(42) & ".txt"
         CptOpenFileDialog.ShowDialog()
     End Sub
 
-    Private Sub BTN_Ok_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BTN_Ok.Click
+    Private Sub BTN_Ok_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OkButton.Click
         Me.Hide()
     End Sub
 
-    Private Sub BTN_ProcessCPT_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BTN_ProcessCPT.Click
+    Private Sub BTN_ProcessCPT_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ProcessCptButton.Click
         Dim ID_At_working As Integer = BoringList.SelectedIndex
         Try
             If ID_At_working >= 0 Then

@@ -44,7 +44,7 @@ Partial Public Class FRM_Helical
         End Try
     End Sub
 
-    Private Sub TXT_Pitch_Validated(sender As Object, e As EventArgs) Handles TXT_pitch.Validated
+    Private Sub TXT_Pitch_Validated(sender As Object, e As EventArgs) Handles PitchBox.Validated
         ValidationErrors.SetError(sender, "")
 
         Dim text As String = sender.Text
@@ -53,7 +53,7 @@ Partial Public Class FRM_Helical
         _sections(id).Helices(_pointIndex).Pitch = sender.Text
     End Sub
 
-    Private Sub TXT_pitch_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TXT_pitch.Validating
+    Private Sub TXT_pitch_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles PitchBox.Validating
         Try
             Dim id As Integer = SectionList.SelectedIndex
             'Validate the input value=============================================================
@@ -69,7 +69,7 @@ Partial Public Class FRM_Helical
             ValidationErrors.SetError(sender, ex.Message)
         End Try
     End Sub
-    Private Sub TXT_s_Validated(sender As Object, e As EventArgs) Handles TXT_s.Validated
+    Private Sub TXT_s_Validated(sender As Object, e As EventArgs) Handles SBox.Validated
         ValidationErrors.SetError(sender, "")
 
         Dim text As String = sender.Text
@@ -78,7 +78,7 @@ Partial Public Class FRM_Helical
         _sections(id).Helices(_pointIndex).S = sender.Text
     End Sub
 
-    Private Sub TXT_s_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TXT_s.Validating
+    Private Sub TXT_s_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles SBox.Validating
         Try
             Dim id As Integer = SectionList.SelectedIndex
             'Validate the input value=============================================================
@@ -133,7 +133,7 @@ Partial Public Class FRM_Helical
         End Try
     End Sub
 
-    Private Sub TXT_EndOffset_Validated(sender As Object, e As EventArgs) Handles TXT_EndOffset.Validated
+    Private Sub TXT_EndOffset_Validated(sender As Object, e As EventArgs) Handles EndOffsetBox.Validated
         ValidationErrors.SetError(sender, "")
 
         Dim text As String = sender.Text
@@ -142,7 +142,7 @@ Partial Public Class FRM_Helical
         _sections(id).InitialOffset = sender.Text
     End Sub
 
-    Private Sub TXT_EndOffset_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TXT_EndOffset.Validating
+    Private Sub TXT_EndOffset_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles EndOffsetBox.Validating
         Try
             Dim id As Integer = SectionList.SelectedIndex
             'Validate the input value=============================================================
@@ -179,7 +179,7 @@ Partial Public Class FRM_Helical
     End Sub
 
 
-    Private Sub TXT_nHelix_Validated(sender As Object, e As EventArgs) Handles TXT_nHelix.Validated
+    Private Sub TXT_nHelix_Validated(sender As Object, e As EventArgs) Handles NHelixBox.Validated
         ValidationErrors.SetError(sender, "")
         Dim text As String = sender.Text
         Dim id As Integer = SectionList.SelectedIndex
@@ -188,7 +188,7 @@ Partial Public Class FRM_Helical
         _sections(id).Nhelix = sender.Text
     End Sub
 
-    Private Sub TXT_nHelix_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TXT_nHelix.Validating
+    Private Sub TXT_nHelix_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles NHelixBox.Validating
         Try
             Dim id As Integer = SectionList.SelectedIndex
             'Validate the input value=============================================================
@@ -220,7 +220,7 @@ Partial Public Class FRM_Helical
         End Try
     End Sub
 
-    Private Sub TXT_TorqueRating_Validated(sender As Object, e As EventArgs) Handles TXT_TorqueRating.Validated
+    Private Sub TXT_TorqueRating_Validated(sender As Object, e As EventArgs) Handles TorqueRatingBox.Validated
         ValidationErrors.SetError(sender, "")
 
         Dim text As String = sender.Text
@@ -229,7 +229,7 @@ Partial Public Class FRM_Helical
         _sections(id).TorqueRating = sender.Text
     End Sub
 
-    Private Sub TXT_TorqueRating_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TXT_TorqueRating.Validating
+    Private Sub TXT_TorqueRating_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles TorqueRatingBox.Validating
         Try
             Dim id As Integer = SectionList.SelectedIndex
             'Validate the input value=============================================================
@@ -241,7 +241,7 @@ Partial Public Class FRM_Helical
         End Try
     End Sub
 
-    Private Sub TXT_kT_Validated(sender As Object, e As EventArgs) Handles TXT_kT.Validated
+    Private Sub TXT_kT_Validated(sender As Object, e As EventArgs) Handles KtBox.Validated
         ValidationErrors.SetError(sender, "")
 
         Dim text As String = sender.Text

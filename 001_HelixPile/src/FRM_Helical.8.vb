@@ -1,17 +1,17 @@
 Partial Class FRM_Helical
     Inherits System.Windows.Forms.Form
 
-    Private Sub TXT_PIPE_r_Validated(sender As Object, e As System.EventArgs) Handles TXT_PIPE_r.Validated
+    Private Sub TXT_PIPE_r_Validated(sender As Object, e As System.EventArgs) Handles PipeRTextBox.Validated
         ValidationErrors.SetError(CType(sender, Control), "")
         Dim text As String = CStr(CallByName(sender, StringResources.Decode("", 62763), CallType.Get))
         Dim index As Integer = SectionList.SelectedIndex
         _sections(index).ExternalPipe.r = CDbl(CallByName(sender, StringResources.Decode("", 61764), CallType.Get))
     End Sub
 
-    Private Sub TXT_Dp_TextChanged(sender As Object, e As System.EventArgs) Handles TXT_Dp.TextChanged
+    Private Sub TXT_Dp_TextChanged(sender As Object, e As System.EventArgs) Handles DpBox.TextChanged
     End Sub
 
-    Private Sub BTN_SelectConfig_Click(sender As Object, e As System.EventArgs) Handles BTN_SelectConfig.Click
+    Private Sub BTN_SelectConfig_Click(sender As Object, e As System.EventArgs) Handles SelectConfigButton.Click
         If PileTypeComboBox.SelectedIndex > NumericConstants.GetInt(1) Then
             Dim index As Integer = SectionList.SelectedIndex
             Dim configIndex As Integer = PileTypeComboBox.SelectedIndex - NumericConstants.GetInt(0)
@@ -21,7 +21,7 @@ Partial Class FRM_Helical
         End If
     End Sub
 
-    Private Sub BTN_SaveConfig_Click(sender As Object, e As System.EventArgs) Handles BTN_SaveConfig.Click
+    Private Sub BTN_SaveConfig_Click(sender As Object, e As System.EventArgs) Handles SaveConfigButton.Click
         Dim config As New CodeTables.Attachment(CountryLookup.GeneralInfo().UnitSystem)
         Dim index As Integer = SectionList.SelectedIndex
         config.PassPileSectionPlatesToConfig(_sections(index), NumericConstants.GetInt(0) <> 0)
@@ -42,7 +42,7 @@ Partial Class FRM_Helical
         PileTypeComboBox.SelectedIndex = selectIndex
     End Sub
 
-    Private Sub BTN_AddConfig_Click(sender As Object, e As System.EventArgs) Handles BTN_AddConfig.Click
+    Private Sub BTN_AddConfig_Click(sender As Object, e As System.EventArgs) Handles AddConfigButton.Click
         Dim config As New CodeTables.Attachment(CountryLookup.GeneralInfo().UnitSystem)
         Dim index As Integer = SectionList.SelectedIndex
         config.PassPileSectionPlatesToConfig(_sections(index), NumericConstants.GetInt(0) <> 0)
@@ -62,7 +62,7 @@ Partial Class FRM_Helical
         PileTypeComboBox.SelectedIndex = NumericConstants.GetInt(1)
     End Sub
 
-    Private Sub BTN_Ideal_Click(sender As Object, e As System.EventArgs) Handles BTN_Ideal.Click
+    Private Sub BTN_Ideal_Click(sender As Object, e As System.EventArgs) Handles IdealButton.Click
         Dim manufacturer As String = StringResources.Decode("", 63455)
         OpenStandardManufacturer(manufacturer)
     End Sub
@@ -97,7 +97,7 @@ Partial Class FRM_Helical
         End If
     End Sub
 
-    Private Sub BTN_EditRC_Click(sender As Object, e As System.EventArgs) Handles BTN_EditRC.Click
+    Private Sub BTN_EditRC_Click(sender As Object, e As System.EventArgs) Handles EditRcButton.Click
         Dim index As Integer = SectionList.SelectedIndex
         If index >= NumericConstants.GetInt(1) Then
             Dim readOnlyMode As Boolean = NumericConstants.GetInt(1) <> 0

@@ -1,7 +1,7 @@
 Partial Public Class FRM_HelicalAnalysisSettings
     Inherits Form
 
-    Private Sub BTNOk_Click(a As Object, b As System.EventArgs) Handles BTNOk.Click
+    Private Sub BTNOk_Click(a As Object, b As System.EventArgs) Handles OkButton.Click
         Dim strR As String
         If IsCalculated Then
             Dim G As Integer
@@ -28,7 +28,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         Me.Hide()
 
     End Sub
-    Private Sub BTNCancel_Click(a As System.Object, b As System.EventArgs) Handles BTNCancel.Click
+    Private Sub BTNCancel_Click(a As System.Object, b As System.EventArgs) Handles CancelButton.Click
         GetValues = False
         Me.Hide()
 
@@ -250,7 +250,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         Me.AdhesionPanelOne.Visible = adhStr
     End Sub
 
-    Private Sub CHK_UserGeoCap_Click(a As Object, b As System.EventArgs) Handles CHK_UserGeoCap.Click
+    Private Sub CHK_UserGeoCap_Click(a As Object, b As System.EventArgs) Handles UserGeoCapCheck.Click
         Select Case CType(a, Object).Checked
             Case 0
                 _analysisSettings.Adhesion.UserGeoCap = False
@@ -352,7 +352,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
     End Sub
 
 
-    Private Sub TXT_EMOD_Validated(a As Object, b As System.EventArgs) Handles TXT_EMOD.Validated
+    Private Sub TXT_EMOD_Validated(a As Object, b As System.EventArgs) Handles EmodBox.Validated
         ValidationErrors.SetError(a, "")
         Dim strText As String
         strText = CType(a, Object).Text
@@ -364,7 +364,7 @@ Partial Public Class FRM_HelicalAnalysisSettings
         End Try
     End Sub
 
-    Private Sub TXT_EMOD_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles TXT_EMOD.Validating
+    Private Sub TXT_EMOD_Validating(a As Object, b As System.ComponentModel.CancelEventArgs) Handles EmodBox.Validating
 
         Try
             ValidateNumber(a, 8.0, 443, "ksi")

@@ -196,7 +196,7 @@ Partial Public Class FRM_Reports
         End If
     End Sub
 
-    Private Sub BTN_Drag_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BTN_Drag.Click
+    Private Sub BTN_Drag_Click(ByVal sender As Object, ByVal e As EventArgs) Handles DragButton.Click
         Try
             Dim sourceNode As TreeNode = ReportTree.SelectedNode
             If Not sourceNode Is Nothing Then

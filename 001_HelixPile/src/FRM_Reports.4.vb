@@ -154,7 +154,7 @@ Partial Public Class FRM_Reports
         Return bOK
     End Function
 
-    Private Sub btnBrowseLogo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnBrowseLogo.Click
+    Private Sub btnBrowseLogo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BrowseLogoButton.Click
         selectReportLogo(LogoPathBox.Text, ReportModule.LogoImage)
         imgReportLogo.Image = Image.FromHbitmap(ReportModule.LogoImage.GetHbitmap)
 
@@ -244,7 +244,7 @@ Partial Public Class FRM_Reports
     End Sub
 
 
-    Private Sub btnErase_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnErase.Click
+    Private Sub btnErase_Click(ByVal sender As Object, ByVal e As EventArgs) Handles EraseButton.Click
         removeSelectedSections()
     End Sub
 

@@ -120,7 +120,7 @@ Partial Public Class FRM_SeismicNew
 
         End Try
     End Sub
-    Private Sub Zone1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ZoneMenuItem1.Click, ZoneMenuItem2.Click, ZoneMenuItem3.Click, ZoneMenuItem4.Click, ZoneMenuItem5.Click
+    Private Sub Zone1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ZoneMenuItem1.Click, Zone2Item.Click, Zone3Item.Click, Zone4Item.Click, ZoneMenuItem5.Click
         Try
             Dim Fact As Double = CDbl(sender.Tag)
             Me.BaseValueBox.Text = Fact

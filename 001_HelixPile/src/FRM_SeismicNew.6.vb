@@ -281,7 +281,7 @@ Partial Public Class FRM_SeismicNew
         Me.Hide()
     End Sub
 
-    Private Sub BTN_cancel_Click(a As Object, b As EventArgs) Handles BTN_cancel.Click
+    Private Sub BTN_cancel_Click(a As Object, b As EventArgs) Handles CancelButton.Click
         Me.Hide()
     End Sub
 

@@ -49,7 +49,7 @@ Partial Public Class FRM_Tiebacks
 
 
 
-    Private Sub TXT_CA1_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ca1Box.Validated
+    Private Sub TXT_CA1_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ca1TextBox.Validated
 
         Dim tagText As String
         Dim tiebackIndex As Integer
@@ -71,7 +71,7 @@ Partial Public Class FRM_Tiebacks
 
         End Try
     End Sub
-    Private Sub TXT_CA1_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Ca1Box.Validating
+    Private Sub TXT_CA1_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Ca1TextBox.Validating
 
         Try
 
@@ -91,7 +91,7 @@ Partial Public Class FRM_Tiebacks
         End Try
 
     End Sub
-    Private Sub TXT_CA2_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ca2Box.Validated
+    Private Sub TXT_CA2_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ca2TextBox.Validated
 
         Dim tagText As String
         Dim tiebackIndex As Integer
@@ -114,7 +114,7 @@ Partial Public Class FRM_Tiebacks
         End Try
     End Sub
 
-    Private Sub TXT_CA2_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Ca2Box.Validating
+    Private Sub TXT_CA2_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Ca2TextBox.Validating
 
         Try
 
@@ -135,7 +135,7 @@ Partial Public Class FRM_Tiebacks
 
     End Sub
 
-    Private Sub TXT_DFRDENS_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DfrDensBox.Validated
+    Private Sub TXT_DFRDENS_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DfrdensTextBox.Validated
 
         Dim tagText As String
         Dim tiebackIndex As Integer
@@ -158,7 +158,7 @@ Partial Public Class FRM_Tiebacks
 
         End Try
     End Sub
-    Private Sub TXT_DFRDENS_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles DfrDensBox.Validating
+    Private Sub TXT_DFRDENS_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles DfrdensTextBox.Validating
 
         Try
 
@@ -189,7 +189,7 @@ Partial Public Class FRM_Tiebacks
 
     End Sub
 
-    Private Sub TXT_CDENS_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CDensBox.Validated
+    Private Sub TXT_CDENS_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CdensTextBox.Validated
 
         Dim tagText As String
         Dim tiebackIndex As Integer
@@ -212,7 +212,7 @@ Partial Public Class FRM_Tiebacks
 
         End Try
     End Sub
-    Private Sub TXT_CDENS_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles CDensBox.Validating
+    Private Sub TXT_CDENS_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles CdensTextBox.Validating
 
         Try
 

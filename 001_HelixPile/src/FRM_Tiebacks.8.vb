@@ -1,7 +1,7 @@
 Partial Public Class FRM_Tiebacks
     Inherits System.Windows.Forms.Form
 
-    Private Sub BTN_Import_Click(sender As Object, e As EventArgs) Handles BTN_Import.Click
+    Private Sub BTN_Import_Click(sender As Object, e As EventArgs) Handles ImportButton.Click
         Dim anchorDatabase As New FRM_AnchorDataBase
         If anchorDatabase.PassValues = True Then
             Dim message = StringResources.Decode("", 60048) & StringResources.Decode("", 61014)

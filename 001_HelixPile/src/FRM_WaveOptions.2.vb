@@ -54,11 +54,11 @@ Partial Public Class FRM_WaveOptions
         End If
 
     End Sub
-    Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BTNOk.Click
+    Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles OkButton.Click
         GetVals = True
         Me.Hide()
     End Sub
-    Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles BTNCancel.Click
+    Private Sub BTNCancel_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
         Me.Hide()
     End Sub
 
@@ -92,7 +92,7 @@ Partial Public Class FRM_WaveOptions
         Next
     End Sub
 
-    Private Sub BTN_SELECT_CEM_Click(sender As Object, e As EventArgs) Handles BTN_SELECT_CEM.Click
+    Private Sub BTN_SELECT_CEM_Click(sender As Object, e As EventArgs) Handles SelectCemButton.Click
         Dim cemshorevariable As New WaveAnalysisModule.WaveAnalysisSettings
         GetFRM(cemshorevariable)
         Dim cemshoreform As New FRM_WaveSelection(cemshorevariable)

@@ -17,10 +17,10 @@ Partial Public Class Form_PierSections
             Me.PierSectionstemp.Sections(SectionList.SelectedIndex).name = SectionDetailsBox.Text
         End If
     End Sub
-    Private Sub ok_Click(sender As Object, e As EventArgs) Handles ok.Click
+    Private Sub ok_Click(sender As Object, e As EventArgs) Handles OkButton.Click
         Me.Close()
     End Sub
-    Private Sub cancel_Click(sender As Object, e As EventArgs) Handles cancel.Click
+    Private Sub cancel_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
         Me.Close()
     End Sub
 

@@ -71,12 +71,12 @@ Partial Public Class Form_PierSections
 
     End Sub
 
-    Private Sub addsection_Click(sender As Object, e As EventArgs) Handles addsection.Click
+    Private Sub addsection_Click(sender As Object, e As EventArgs) Handles AddSectionButton.Click
         PierSectionstemp.Sections.Add(New ConcreteCircularLORNETIA("Section" & PierSectionstemp.Sections.Count))
         updateListBox(PierSectionstemp.Sections.Count - 1)
     End Sub
 
-    Private Sub deletesection_Click(sender As Object, e As EventArgs) Handles deletesection.Click
+    Private Sub deletesection_Click(sender As Object, e As EventArgs) Handles DeleteSectionButton.Click
 
         If PierSectionstemp.Sections.Count = 1 Then
             MsgBox("Not valid Action")

@@ -153,7 +153,7 @@ Partial Public Class FRM_SummaryPage
         End Try
     End Sub
 
-    Private Sub BTN_CopyTable_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BTN_CopyTable.Click
+    Private Sub BTN_CopyTable_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CopyTableButton.Click
         Try
             Dim IdxActivePage As Integer = Me.PagesTabs.SelectedIndex
             Dim ActiveTabName As String = Me.PagesTabs.SelectedTab.Text

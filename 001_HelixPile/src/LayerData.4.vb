@@ -84,7 +84,7 @@ Partial Public Class LayerData
         End Try
     End Sub
 
-    Private Sub TXT_OCR_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles TXT_OCR.Validated
+    Private Sub TXT_OCR_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles OcrBox.Validated
         InputErrorProvider.SetError(sender, "")
         Dim h As Integer = _layerIndex + 1
         Dim HBORING As Integer = BoringListBox.SelectedIndex + 1
@@ -98,7 +98,7 @@ Partial Public Class LayerData
         KoTextBox.Text = _boringList(HBORING).Layers(h).Ko
         GetTemporaryBoring(HBORING)
     End Sub
-    Private Sub TXT_OCR_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TXT_OCR.Validating
+    Private Sub TXT_OCR_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OcrBox.Validating
 
         Try
             Dim mymin As Double = 0.3
@@ -246,7 +246,7 @@ Partial Public Class LayerData
             Return 0 ' trường hợp không tìm được
         End Try
     End Function
-    Private Sub BTNaddBoring_Click(sender As Object, e As EventArgs) Handles BTNaddBoring.Click
+    Private Sub BTNaddBoring_Click(sender As Object, e As EventArgs) Handles AddBoringButton.Click
         Try
             _boringList.Add(New BoringHelpers.Boring(False, False)) ' add boring object
             _boringCount = _boringList.Count - 1       ' set boring index = last one

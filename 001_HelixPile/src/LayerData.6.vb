@@ -24,7 +24,7 @@ Partial Public Class LayerData
         End If
     End Sub
 
-    Private Sub BTN_CPT_Click(sender As Object, e As System.EventArgs) Handles BTN_CPT.Click
+    Private Sub BTN_CPT_Click(sender As Object, e As System.EventArgs) Handles CptButton.Click
         'CPTs here.
         Dim iniCPTI As Integer = CptCombo.SelectedIndex 'current cpt selected
         Dim IniCPT As Integer = -1
@@ -76,7 +76,7 @@ Partial Public Class LayerData
 
 
 
-    Private Sub BTN_SuProfiles_Click(sender As Object, e As System.EventArgs) Handles BTN_SuProfiles.Click
+    Private Sub BTN_SuProfiles_Click(sender As Object, e As System.EventArgs) Handles SuProfilesButton.Click
         Dim SuProList As New List(Of String)
         Dim Suids As New List(Of String)
 
