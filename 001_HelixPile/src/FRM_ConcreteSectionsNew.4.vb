@@ -294,16 +294,16 @@ Partial Public Class FRM_ConcreteSectionsNew
 
     End Sub
 
-    Private Sub BTNOk_Click(a As Object, b As EventArgs) Handles BTNOk.Click
+    Private Sub BTNOk_Click(a As Object, b As EventArgs) Handles OkButton.Click
         GetVals = True
         Me.Hide()
     End Sub
 
     Private Sub BTNCancel_Click(a As Object, b As EventArgs) _
-    Handles BTNCancel.Click
+    Handles CancelButton.Click
         Me.Hide()
     End Sub
-    Private Sub BTNNew_Click(a As Object, b As EventArgs) Handles BTNNew.Click
+    Private Sub BTNNew_Click(a As Object, b As EventArgs) Handles NewButton.Click
         Dim c As Integer = _sections.GetUpperBound(0)
         ReDim Preserve _sections(c + 1)
         _sections(c + 1) = _sections(c)
@@ -316,7 +316,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         ResetDetailedSection(SectionList.SelectedIndex)
     End Sub
     Private Sub BTNdelete_Click(a As Object, b As EventArgs) _
-    Handles BTNdelete.Click
+    Handles DeleteButton.Click
         Dim c As Integer = _sections.GetUpperBound(0)
         Dim k As Integer
         Dim i = SectionList.SelectedIndex
@@ -444,5 +444,17 @@ Partial Public Class FRM_ConcreteSectionsNew
         BwTextBox.Validated
         InputErrorProvider.SetError(a, "")
         ResetDetailedSection(SectionList.SelectedIndex)
+    End Sub
+
+    ' Each button of the type drop-down gives the selected section the type number that
+    ' UpdateSectionImageOptions shows for it, then the form shows that section again.
+    Private Sub TypeButton_Click(sender As Object, e As EventArgs) Handles TypeRectButton.Click, TypeCircleButton.Click, TypeTeeButton.Click,
+        TypeAngleButton.Click, TypeChannelButton.Click, TypeIButton.Click, TypeBoxButton.Click, TypePipeButton.Click, TypeCustomButton.Click
+        Dim buttons() As Object = {TypeRectButton, TypeCircleButton, TypeTeeButton, TypeAngleButton, TypeChannelButton, TypeIButton, TypePipeButton, TypeBoxButton, TypeCustomButton}
+        Dim types() As Integer = {0, 1, 2, 3, 4, 7, 9, 8, 10}
+        Dim i As Integer = Math.Max(SectionList.SelectedIndex, 0)
+        _sections(i).Type = types(Array.IndexOf(buttons, sender))
+        UpdateMyWaleForm(_sections(i))
+        ResetDetailedSection(i)
     End Sub
 End Class

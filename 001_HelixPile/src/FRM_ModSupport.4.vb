@@ -403,7 +403,7 @@ Partial Public Class FRM_ModSupport
 
 
     End Sub
-    Private Sub TXT_S_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles TXT_S.Validated
+    Private Sub TXT_S_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles STextBox.Validated
         ErrorNotifier.SetError(sender, "")
     End Sub
 #End Region
