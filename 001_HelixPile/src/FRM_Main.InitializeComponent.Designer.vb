@@ -641,6 +641,8 @@ Partial Public Class FRM_Main
         Me.ViewSectionMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.MainApplicationMenu = New Elegant.Ui.ApplicationMenu()
         Me.MainRightPaneMenu = New Elegant.Ui.ApplicationMenuRightPanePopupMenu()
+        Me.MainApplicationMenu.RightPanePopupMenu = Me.MainRightPaneMenu
+        Me.MainRibbon.ApplicationMenu = Me.MainApplicationMenu
         Me.SecondaryContextMenuStrip = New System.Windows.Forms.ContextMenuStrip(Me._components)
         Me.ActionMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.PilePopupMenu = New Elegant.Ui.PopupMenu(Me._components)
