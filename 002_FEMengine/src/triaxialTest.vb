@@ -11,6 +11,7 @@ Public Class triaxialTest
     Public Pradial As Double
     Public Ptop As Double
     Public eaxialMax As Double
+    Public iterations As Integer
     Public q As New List(Of Double)
     Public eaxial As New List(Of Double)
     Public ev As New List(Of Double)
@@ -54,6 +55,8 @@ Public Class triaxialTest
     Public Sub defineTriaxialPushover(ByRef Prad, ByRef eaxialMax, ByVal iterations, ByRef law)
         materialModel = law
         Pradial = Prad
+        Me.eaxialMax = eaxialMax
+        Me.iterations = iterations
         For i = 1 To iterations
 
         Next
@@ -76,18 +79,23 @@ Public Class triaxialTest
         ' Strains at the end of confinement are kept so later axial and volumetric strains are
         ' measured from that state.
         Dim ECS = materialModel.GetEtot
-        Dim ev0 = ECS(0, 0) + ECS(1, 0) + ECS(3, 0)
+        Dim ev0 = ECS(0, 0) + ECS(1, 0) + ECS(2, 0)
         Dim eaxial0 = ECS(0, 0)
         Sexternal(0) = 0
         Sexternal(1) = Pradial
         Sexternal(2) = Pradial
-        ECS = materialModel.GetEtot
-        Dim S = materialModel.getStress
-        ' The sign flip makes q equal S(1) minus S(0), e.g. S(0) = -300 and S(1) = -100 give q =
-        ' 200.
-        q.Add(-1 * (S(0, 0) - S(1, 0)))
-        eaxial.Add(-1 * (ECS(0, 0) - eaxial0))
-        ev.Add(ECS(0, 0) + ECS(1, 0) + ECS(3, 0) - ev0)
+        ' The axial strain is pushed in equal compressive steps up to eaxialMax while the radial
+        ' stress stays at the cell pressure; one point is recorded per step.
+        For stepIndex = 1 To iterations
+            SolveNewtonPushover(Sexternal, -eaxialMax / iterations, materialModel)
+            ECS = materialModel.GetEtot
+            Dim S = materialModel.getStress
+            ' The sign flip makes q equal S(1) minus S(0), e.g. S(0) = -300 and S(1) = -100 give q =
+            ' 200.
+            q.Add(-1 * (S(0, 0) - S(1, 0)))
+            eaxial.Add(-1 * (ECS(0, 0) - eaxial0))
+            ev.Add(ECS(0, 0) + ECS(1, 0) + ECS(2, 0) - ev0)
+        Next
     End Sub
     ''' <summary>
     ''' Newton iteration on the strain increment ds, measured from the last committed state, until
@@ -149,8 +157,6 @@ Public Class triaxialTest
             Next
             conint += 1
         End While
-        ' The message box blocks until it is dismissed.
-        MsgBox(conint)
         law.update()
     End Sub
     ''' <summary>

@@ -38,17 +38,25 @@ Public Class FrictionTriaxialReductionTests
     End Sub
 
     <Fact>
-    Public Sub TriaxialDriverConsolidatesTheLawToTheCellPressure()
+    Public Sub TriaxialDriverPushesTheLawFromTheCellPressureToFailure()
+        ' E = 1000, v = 0.25, c = 10, phi = 30 degrees, no hardening, under a cell pressure of 100.
         Dim law As New MohrCoulomb(1, 1000.0, 0.25, 10.0, Math.PI / 6, 0.0, 0.0)
         Dim test As New triaxialTest()
-        test.defineTriaxialPushover(-100.0, 0.1, 10, law)
+        test.defineTriaxialPushover(-100.0, 0.5, 50, law)
         test.RunTriaxialPushover()
+        Assert.Equal(50, test.q.Count)
+        ' Elastic start: q = E * axial strain, volumetric strain = -(1 - 2v) * axial strain.
+        Assert.Equal(10.0, test.q(0), 3)
+        Assert.Equal(0.01, test.eaxial(0), 9)
+        Assert.Equal(-0.005, test.ev(0), 9)
+        ' The path reaches the law's yield surface and stays on it (no hardening), well below the
+        ' elastic line, with the radial stress still at the cell pressure.
+        Assert.Equal(0.5, test.eaxial.Last(), 9)
+        Assert.True(test.q.Last() < 0.5 * 1000.0 / 2)
+        Assert.Equal(test.q(40), test.q.Last(), 6)
         Dim s As DenseMatrix = law.getStress()
-        For i = 0 To 2
-            Assert.Equal(-100.0, s(i, 0), 3)
-        Next
-        Assert.Equal(0.0, test.q.Single(), 3)
-        Assert.Equal(0.0, test.eaxial.Single(), 9)
+        Assert.Equal(-100.0, s(1, 0), 3)
+        Assert.Equal(-100.0 - test.q.Last(), s(0, 0), 3)
     End Sub
 
     <Fact>
