@@ -29,7 +29,7 @@ Public Class CorrelationPickerForm
         Call InitFormLocale()
 
         Try
-            Call UpdateSelector(ModelInfo.GeneralInfo().UnitSystem, MyN60)
+            Call UpdateSelector(CountryLookup.GeneralInfo().UnitSystem, MyN60)
         Catch ex As Exception
         End Try
 

@@ -23,7 +23,7 @@ Partial Public Class CptForm
             Dim sp As New CptAnalysis.CptImporter
             Dim tSmBOut As String = "是否需要把某些土層賦予OCR? "
 
-            Dim WL As Double = ModelInfo.Project3D.DesignSections(0).Water.GWT
+            Dim WL As Double = CountryLookup.Project3D.DesignSections(0).Water.GWT
             If MsgBox(tSmBOut, MsgBoxStyle.YesNo, "Soil Settings") = MsgBoxResult.Yes Then
 
                 Dim LimitValue As Double
@@ -34,7 +34,7 @@ Partial Public Class CptForm
                     LimitValue = 130.0
                 End If
 
-                Dim I As Integer = ModelInfo.Project3D.DesignSections(AppState.tmSectionIndex).BoringIndex
+                Dim I As Integer = CountryLookup.Project3D.DesignSections(AppState.tmSectionIndex).BoringIndex
                 Dim MWA As New SoilProfiling.SoilProfile
 
                 MWA.SplitFactorA = Me.FirstTextBox.Text
@@ -42,23 +42,23 @@ Partial Public Class CptForm
 
                 Dim NewBoring As New BoringHelpers.Boring(False, False)
                 Dim OriginBoring As BoringHelpers.Boring
-                If Not I <= ModelInfo.Project3D.Borings.Count - 1 Then
+                If Not I <= CountryLookup.Project3D.Borings.Count - 1 Then
                     OriginBoring = New BoringHelpers.Boring(False, False)
                     OriginBoring.Name = "_BD-Origin"
                     OriginBoring.Layers(1).OCR = 4.0
                     OriginBoring.Layers(1).Ko = 1.7
-                    ModelInfo.Project3D.Borings.Add(OriginBoring)
+                    CountryLookup.Project3D.Borings.Add(OriginBoring)
                 End If
-                ModelInfo.Project3D.Borings(I).CopyTo(NewBoring, False, True)
-                MWA.SetSoilTypesAndBoring(LimitValue, ModelInfo.Project3D.SoilTypes, _cptRecords(Me.BoringList.SelectedIndex), NewBoring, WL, ModelInfo.Project3D.GeneralInfo, Me.AutoSaveCheck.Checked, consolidated)
+                CountryLookup.Project3D.Borings(I).CopyTo(NewBoring, False, True)
+                MWA.SetSoilTypesAndBoring(LimitValue, CountryLookup.Project3D.SoilTypes, _cptRecords(Me.BoringList.SelectedIndex), NewBoring, WL, CountryLookup.Project3D.GeneralInfo, Me.AutoSaveCheck.Checked, consolidated)
 
                 If MsgBox(tmOutputMsg2, MsgBoxStyle.YesNo, "BoringData") = MsgBoxResult.Yes Then
-                    ModelInfo.Project3D.Borings.Add(NewBoring)
-                    I = ModelInfo.Project3D.Borings.Count - 1
-                    ModelInfo.Project3D.Borings.Item(I).Name = "CPT Interpreted Boring " & ModelInfo.Project3D.Borings.Count
+                    CountryLookup.Project3D.Borings.Add(NewBoring)
+                    I = CountryLookup.Project3D.Borings.Count - 1
+                    CountryLookup.Project3D.Borings.Item(I).Name = "CPT Interpreted Boring " & CountryLookup.Project3D.Borings.Count
                 Else
                     '這程式是直接覆蓋  以下是覆蓋
-                    NewBoring.CopyTo(ModelInfo.Project3D.Borings(I), False, True)
+                    NewBoring.CopyTo(CountryLookup.Project3D.Borings(I), False, True)
                 End If
 
                 MsgBox("Done", MsgBoxStyle.OkOnly, "CPT")

@@ -19,11 +19,11 @@ Partial Public Class CptForm
         ' Add any initialization after the InitializeComponent() call.
         Call InitFormLocale()
 
-        Dim prj = ModelInfo.Project3D
+        Dim prj = CountryLookup.Project3D
         Dim uBa As Integer = AppState.SelectedLoadCase
         uBa = SummaryTableBuilder.GetMyDSparent(prj.DesignSections, uBa)
 
-        ChangeGRDcptHeadersUnits(ModelInfo.Project3D.GeneralInfo)
+        ChangeGRDcptHeadersUnits(CountryLookup.Project3D.GeneralInfo)
         Dim CL As New CptAnalysis.CptSounding(1)
 
         If prj.CptRecords IsNot Nothing Then

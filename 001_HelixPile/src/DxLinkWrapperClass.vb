@@ -99,8 +99,8 @@ Partial Public Class DxLinkWrapperClass
 
     Public Sub updateWallTemplates(ByRef P3)
         internalProject.GlobalProjectDB.ClearWallDefinitions()
-        For iWall As Integer = 0 To ModelInfo.Project3D.Walls.GetUpperBound(0)
-            Dim wColl As WallDesign.Wall = ModelInfo.Project3D.Walls(iWall)
+        For iWall As Integer = 0 To CountryLookup.Project3D.Walls.GetUpperBound(0)
+            Dim wColl As WallDesign.Wall = CountryLookup.Project3D.Walls(iWall)
             Try
                 Dim generatedTemplates As List(Of WallTemplateDx) = ProjectExportHelpers.ModelExporter.GenerateFullWallTemplate(wColl, P3)
                 For iTempl As Integer = 0 To generatedTemplates.Count - 1
@@ -197,7 +197,7 @@ Partial Public Class DxLinkWrapperClass
     Public Function GetSegmentReferencePoints(tag As String, ByRef typeFilter As List(Of Integer), filterByElevation As Boolean, elevation As Double, UseRelativeElevations As Boolean) As List(Of Vertex)
         Dim seg As WallSegmentDx = internalProject.CurrentModel().FindSegmentByTag(tag)
         If seg Is Nothing Then Return Nothing
-        DeepExEntity.dbRef = ModelInfo.Project3D.DxLink.internalProject.GlobalProjectDB
+        DeepExEntity.dbRef = CountryLookup.Project3D.DxLink.internalProject.GlobalProjectDB
         Return seg.GetAllItemsReferencePoint(typeFilter, filterByElevation, elevation, UseRelativeElevations)
     End Function
 
@@ -998,7 +998,7 @@ Partial Public Class DxLinkWrapperClass
             Dim txtHtconverted As Double = 2 * txtHt * conversionScaleH
             Dim txtHtTextConverted As Double = txtHt * conversionScaleT
             Dim unitText As String
-            Select Case ModelInfo.Project3D.GeneralInfo.UnitSystem
+            Select Case CountryLookup.Project3D.GeneralInfo.UnitSystem
                 Case UnitSystemType.Metric
                     unitText = "Zm"
                 Case UnitSystemType.Imperial

@@ -33,16 +33,16 @@ Public Class ESTForm_DR_qC_Baldi
         InitFormLocale()
         'TRADUZIONE
 
-        LabelSveValue.Text = ModelInfo.GeneralInfo().c
-        LabelSveUnit.Text = ModelInfo.GeneralInfo().c
+        LabelSveValue.Text = CountryLookup.GeneralInfo().c
+        LabelSveUnit.Text = CountryLookup.GeneralInfo().c
 
         'Initialize GRAPHs
-        CurvePicker.XAxisTitle += ModelInfo.GeneralInfo().c
-        CurvePicker.YAxisTitle += ModelInfo.GeneralInfo().c
+        CurvePicker.XAxisTitle += CountryLookup.GeneralInfo().c
+        CurvePicker.YAxisTitle += CountryLookup.GeneralInfo().c
 
         'Initialize VALUEs
         Try
-            UpdateSelector(ModelInfo.GeneralInfo.UnitSystem, MySVE)
+            UpdateSelector(CountryLookup.GeneralInfo.UnitSystem, MySVE)
         Catch ex As Exception
 
         End Try
@@ -87,15 +87,15 @@ Public Class ESTForm_DR_qC_Baldi
 
         Try
             'Generating Data
-            EarthPressure.SetBaldiDRgraphs(82, x1, x2, ModelInfo.Project3D.GeneralInfo.UnitSystem)
-            EarthPressure.SetBaldiDRgraphs(5, x3, x4, ModelInfo.Project3D.GeneralInfo.UnitSystem)
-            EarthPressure.SetBaldiDRgraphs(22, x5, x6, ModelInfo.Project3D.GeneralInfo.UnitSystem)
-            EarthPressure.SetBaldiDRgraphs(17, x7, x8, ModelInfo.Project3D.GeneralInfo.UnitSystem)
-            EarthPressure.SetBaldiDRgraphs(111, x9, x10, ModelInfo.Project3D.GeneralInfo.UnitSystem)
-            EarthPressure.SetBaldiDRgraphs(2, x11, x12, ModelInfo.Project3D.GeneralInfo.UnitSystem)
-            EarthPressure.SetBaldiDRgraphs(155, x13, x14, ModelInfo.Project3D.GeneralInfo.UnitSystem)
-            EarthPressure.SetBaldiDRgraphs(247, x15, x16, ModelInfo.Project3D.GeneralInfo.UnitSystem)
-            EarthPressure.SetBaldiDRgraphs(9, x17, x18, ModelInfo.Project3D.GeneralInfo.UnitSystem)
+            EarthPressure.SetBaldiDRgraphs(82, x1, x2, CountryLookup.Project3D.GeneralInfo.UnitSystem)
+            EarthPressure.SetBaldiDRgraphs(5, x3, x4, CountryLookup.Project3D.GeneralInfo.UnitSystem)
+            EarthPressure.SetBaldiDRgraphs(22, x5, x6, CountryLookup.Project3D.GeneralInfo.UnitSystem)
+            EarthPressure.SetBaldiDRgraphs(17, x7, x8, CountryLookup.Project3D.GeneralInfo.UnitSystem)
+            EarthPressure.SetBaldiDRgraphs(111, x9, x10, CountryLookup.Project3D.GeneralInfo.UnitSystem)
+            EarthPressure.SetBaldiDRgraphs(2, x11, x12, CountryLookup.Project3D.GeneralInfo.UnitSystem)
+            EarthPressure.SetBaldiDRgraphs(155, x13, x14, CountryLookup.Project3D.GeneralInfo.UnitSystem)
+            EarthPressure.SetBaldiDRgraphs(247, x15, x16, CountryLookup.Project3D.GeneralInfo.UnitSystem)
+            EarthPressure.SetBaldiDRgraphs(9, x17, x18, CountryLookup.Project3D.GeneralInfo.UnitSystem)
 
             Dim namex As String
             namex = "σ'vm=    (σa*=0.5)"
@@ -192,7 +192,7 @@ Public Class ESTForm_DR_qC_Baldi
         Try
             Dim SvEff As Double = CDbl(Me.SveTextBox.Text)
             ConeResistance = CDbl(value)
-            RelativeDensity = EarthPressure.Soil_EST_DR_Sand_Qc_Jamiolkowski1988(ConeResistance, SvEff, ModelInfo.Project3D.GeneralInfo.UnitSystem)
+            RelativeDensity = EarthPressure.Soil_EST_DR_Sand_Qc_Jamiolkowski1988(ConeResistance, SvEff, CountryLookup.Project3D.GeneralInfo.UnitSystem)
             RelativeDensity = Math.Round(RelativeDensity, 0)
             DrTextBox.Text = RelativeDensity
         Catch ex As Exception

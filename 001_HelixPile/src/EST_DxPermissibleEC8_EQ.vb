@@ -33,11 +33,11 @@ Public Class EST_DxPermissibleEC8_EQ
         ' Aggiungere le eventuali istruzioni di inizializzazione dopo la chiamata a InitializeComponent().
         InitFormLocale()
 
-        Me.UnitLabel.Text = ModelInfo.Project3D.GeneralInfo.LengthUnitString
-        Me.CorrelationPicker.YAxisTitle += " [" & ModelInfo.Project3D.GeneralInfo.LengthUnitString & "]"
+        Me.UnitLabel.Text = CountryLookup.Project3D.GeneralInfo.LengthUnitString
+        Me.CorrelationPicker.YAxisTitle += " [" & CountryLookup.Project3D.GeneralInfo.LengthUnitString & "]"
 
         Try
-            Me.UpdateSelector(ModelInfo.Project3D.GeneralInfo.UnitSystem)
+            Me.UpdateSelector(CountryLookup.Project3D.GeneralInfo.UnitSystem)
         Catch ex As Exception
 
         End Try
@@ -171,7 +171,7 @@ Public Class EST_DxPermissibleEC8_EQ
         Try
             DX = CDbl(tempo)
             MyAbase = CDbl(Me.AbaseTextBox.Text)
-            MyR = SeismicCalculations.EquilibriumSolver.R_SeismicFromDallow(DX, MySS, MyAbase, ModelInfo.Project3D.GeneralInfo.UnitSystem, MyST, MyIMP)
+            MyR = SeismicCalculations.EquilibriumSolver.R_SeismicFromDallow(DX, MySS, MyAbase, CountryLookup.Project3D.GeneralInfo.UnitSystem, MyST, MyIMP)
 
             Me.RTextBox.Text = Math.Round(MyR, 3)
         Catch ex As Exception

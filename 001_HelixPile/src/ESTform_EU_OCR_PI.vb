@@ -24,12 +24,12 @@ Public Class ESTform_EU_OCR_PI
 
         InitFormLocale()
 
-        UnitLabel.Text = ModelInfo.GeneralInfo().SuSymbol
-        UnitNameLabel.Text = ModelInfo.GeneralInfo().SuSymbol
-        CorrelationGraph.YAxisTitle += "Eu (" + ModelInfo.GeneralInfo().SuSymbol + ")"
+        UnitLabel.Text = CountryLookup.GeneralInfo().SuSymbol
+        UnitNameLabel.Text = CountryLookup.GeneralInfo().SuSymbol
+        CorrelationGraph.YAxisTitle += "Eu (" + CountryLookup.GeneralInfo().SuSymbol + ")"
 
         Try
-            UpdateSelector(ModelInfo.GeneralInfo().UnitSystem, MyPIindex)
+            UpdateSelector(CountryLookup.GeneralInfo().UnitSystem, MyPIindex)
         Catch ex As Exception
 
         End Try

@@ -31,10 +31,10 @@ Public Class ESTform_EloadomDR
 
         ' Add any initialization after the InitializeComponent() call.
         Me.InitFormLocale()
-        Me.LabelUnitSuffix.Text = ModelInfo.GeneralInfo().uL
-        Me.CorrelationPicker.YAxisTitle &= "energy (" & ModelInfo.GeneralInfo().uL & ")"
+        Me.LabelUnitSuffix.Text = CountryLookup.GeneralInfo().uL
+        Me.CorrelationPicker.YAxisTitle &= "energy (" & CountryLookup.GeneralInfo().uL & ")"
         Try
-            UpdateSelector(ModelInfo.GeneralInfo().UnitSystem)
+            UpdateSelector(CountryLookup.GeneralInfo().UnitSystem)
         Catch ex As Exception
 
         End Try

@@ -24,18 +24,18 @@ Public Class ESTform_EsoilfromQc
         InitializeComponent()
         InitFormLocale()
 
-        QcLabel.Text = ModelInfo.GeneralInfo().c
-        EvcLabel.Text = ModelInfo.GeneralInfo().c
+        QcLabel.Text = CountryLookup.GeneralInfo().c
+        EvcLabel.Text = CountryLookup.GeneralInfo().c
 
         'append unit convertion to axes titles
         CorrelationPicker.YAxisTitle = CorrelationPicker.YAxisTitle & " x " &
-            ModelInfo.GeneralInfo().c & "/"
+            CountryLookup.GeneralInfo().c & "/"
 
         CorrelationPicker.XAxisTitle = CorrelationPicker.XAxisTitle & " x " &
-            ModelInfo.GeneralInfo().c & "/"
+            CountryLookup.GeneralInfo().c & "/"
 
         Try
-            UpdateSelector(ModelInfo.GeneralInfo().UnitSystem)
+            UpdateSelector(CountryLookup.GeneralInfo().UnitSystem)
         Catch ex As Exception
 
         End Try

@@ -18,7 +18,7 @@ Public Class ESTform_FpeakFromDR_Bolton
         InitFormLocale()
 
         Try
-            UpdateSelector(ModelInfo.GeneralInfo().UnitSystem)
+            UpdateSelector(CountryLookup.GeneralInfo().UnitSystem)
         Catch ex As Exception
         End Try
         MyDFR = Math.Max(MyDFR, NumericConstants.GetDouble(8))

@@ -23,7 +23,7 @@ Public Class ESTform_FrPeakRalnelor
         InitializeComponent()
         InitFormLocale()
         Try
-            UpdateSelector(ModelInfo.GeneralInfo().UnitSystem)
+            UpdateSelector(CountryLookup.GeneralInfo().UnitSystem)
         Catch ex As Exception
 
         End Try

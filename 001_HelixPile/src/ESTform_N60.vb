@@ -22,8 +22,8 @@ Public NotInheritable Class ESTform_N60
         ' Add any initialization after the InitializeComponent() call.
         SptCount = NSPT1 : EffectiveStress = SVE1 : HammerEnergy = n1
         SptTextBox.Text = SptCount : HammerTextBox.Text = HammerEnergy : SVeffTextBox.Text = EffectiveStress
-        Me.UnitLabel.Text = ModelInfo.GeneralInfo().c
-        UnitSystem = ModelInfo.GeneralInfo().UnitSystem
+        Me.UnitLabel.Text = CountryLookup.GeneralInfo().c
+        UnitSystem = CountryLookup.GeneralInfo().UnitSystem
         If EQ <= 1 Then
             Eq60 = 1
         Else

@@ -24,7 +24,7 @@ Public Class ESTform_SuNkPI
         InitializeComponent() 'Necessary information for designer
         InitFormLocale()
         Try
-            Call UpdateSelector(ModelInfo.GeneralInfo.UnitSystem)
+            Call UpdateSelector(CountryLookup.GeneralInfo.UnitSystem)
         Catch ex As Exception
         End Try
         MyNk = Math.Max(MyNk, 8)
@@ -38,9 +38,9 @@ Public Class ESTform_SuNkPI
             ConeFactorNk = 8
             PIindex = 8
         End Try
-        Me.UnitLabelOne.Text = ModelInfo.GeneralInfo.c
-        Me.UnitLabelTwo.Text = ModelInfo.GeneralInfo.c
-        Me.UnitLabelThree.Text = ModelInfo.GeneralInfo.c
+        Me.UnitLabelOne.Text = CountryLookup.GeneralInfo.c
+        Me.UnitLabelTwo.Text = CountryLookup.GeneralInfo.c
+        Me.UnitLabelThree.Text = CountryLookup.GeneralInfo.c
         Call UpdateForm(PIindex, ConeFactorNk, UndrainedShearStrength, ConeResistance, VerticalStress)
         ShowDialog()
         If Aceptado Then Result = True

@@ -31,7 +31,7 @@ Public Class ESTform_Su_PI_OCR
 
         'update the selector form
         Try
-            UpdateSelector(ModelInfo.GeneralInfo().UnitSystem, MyPIindex)
+            UpdateSelector(CountryLookup.GeneralInfo().UnitSystem, MyPIindex)
         Catch ex As Exception
         End Try
 
@@ -54,8 +54,8 @@ Public Class ESTform_Su_PI_OCR
             RATIO = NumericConstants.GetDouble2(8)
         End Try
         '
-        Me.UnitLabel.Text = ModelInfo.GeneralInfo().c
-        Me.SuUnitLabel.Text = ModelInfo.GeneralInfo().c
+        Me.UnitLabel.Text = CountryLookup.GeneralInfo().c
+        Me.SuUnitLabel.Text = CountryLookup.GeneralInfo().c
 
 
         UpdateForm(PIindex, OCR, Su, SVE)

@@ -25,7 +25,7 @@ Public Class FEballastLayer3D
         Me.Kz = Params.ShearStiffnessZ * BinaryResources.GetDouble(804) * BinaryResources.GetDouble(306)
         Me.rho = CDbl(Params.GetDensity())
         Me.EarthPressureCoefficient = Params.KoNormallyConsolidated
-        Me.Wz = -Params.UnitWeightTotal * ModelInfo.Project3D.GeneralInfo.v
+        Me.Wz = -Params.UnitWeightTotal * CountryLookup.Project3D.GeneralInfo.v
     End Sub
 
     Public Sub AddLocator(ByRef x As List(Of Double), ByRef y As List(Of Double), ByRef z As List(Of Double), ByRef Ho As Double)

@@ -53,22 +53,22 @@ Public Class FRM_3DFEM
         End If
 
         GraphicsHelpers2.loadtexture(2, graphics3Dpath & "\rotation1.png")
-        ModelInfo.Project3D.FEM3D.UseFEM3D = True
+        CountryLookup.Project3D.FEM3D.UseFEM3D = True
         GraphicsHelpers2.loadtexture(3, graphics3Dpath & "\rotation2.png")
 
         GraphicsHelpers2.loadtexture(4, graphics3Dpath & "\rotation2_hover.png")
 
-        For i As Integer = 1 To ModelInfo.Project3D.MaxNumberOfStages()
+        For i As Integer = 1 To CountryLookup.Project3D.MaxNumberOfStages()
             StageTabs.TabPages.Add("Stage " & i)
         Next
         updatefloor = True
-        ModelInfo.Project3D.Selected_FEM3D_Stage = Math.Min(ModelInfo.Project3D.Selected_FEM3D_Stage, ModelInfo.Project3D.MaxNumberOfStages())
-        If ModelInfo.Project3D.Selected_FEM3D_Stage = -1 Then
+        CountryLookup.Project3D.Selected_FEM3D_Stage = Math.Min(CountryLookup.Project3D.Selected_FEM3D_Stage, CountryLookup.Project3D.MaxNumberOfStages())
+        If CountryLookup.Project3D.Selected_FEM3D_Stage = -1 Then
             StageTabs.SelectedIndex = 0
-            ModelInfo.Project3D.Selected_FEM3D_Stage = 0
+            CountryLookup.Project3D.Selected_FEM3D_Stage = 0
         Else
 
-            StageTabs.SelectedIndex = ModelInfo.Project3D.Selected_FEM3D_Stage
+            StageTabs.SelectedIndex = CountryLookup.Project3D.Selected_FEM3D_Stage
         End If
 
         UpdateStageTabs = False
@@ -82,25 +82,25 @@ Public Class FRM_3DFEM
         target.z = tarz
 
 
-        If IsNothing(ModelInfo.Project3D.meshes) Then
-            For i As Integer = 0 To ModelInfo.Project3D.MaxNumberOfStages()
-                ModelInfo.Project3D.FEM3D_Stages.Add(New FEM3D_Stage_properties)
+        If IsNothing(CountryLookup.Project3D.meshes) Then
+            For i As Integer = 0 To CountryLookup.Project3D.MaxNumberOfStages()
+                CountryLookup.Project3D.FEM3D_Stages.Add(New FEM3D_Stage_properties)
             Next
 
-        ElseIf ModelInfo.Project3D.MaxNumberOfStages() > ModelInfo.Project3D.FEM3D_Stages.Count - 1 Then
-            For i As Integer = ModelInfo.Project3D.FEM3D_Stages.Count To ModelInfo.Project3D.MaxNumberOfStages()
-                ModelInfo.Project3D.FEM3D_Stages.Add(New FEM3D_Stage_properties)
+        ElseIf CountryLookup.Project3D.MaxNumberOfStages() > CountryLookup.Project3D.FEM3D_Stages.Count - 1 Then
+            For i As Integer = CountryLookup.Project3D.FEM3D_Stages.Count To CountryLookup.Project3D.MaxNumberOfStages()
+                CountryLookup.Project3D.FEM3D_Stages.Add(New FEM3D_Stage_properties)
             Next
-        ElseIf ModelInfo.Project3D.MaxNumberOfStages() < ModelInfo.Project3D.FEM3D_Stages.Count - 1 Then
-            For ix As Integer = 1 To ModelInfo.Project3D.FEM3D_Stages.Count - 1 - ModelInfo.Project3D.MaxNumberOfStages()
-                ModelInfo.Project3D.FEM3D_Stages.RemoveAt(ModelInfo.Project3D.FEM3D_Stages.Count - 1)
+        ElseIf CountryLookup.Project3D.MaxNumberOfStages() < CountryLookup.Project3D.FEM3D_Stages.Count - 1 Then
+            For ix As Integer = 1 To CountryLookup.Project3D.FEM3D_Stages.Count - 1 - CountryLookup.Project3D.MaxNumberOfStages()
+                CountryLookup.Project3D.FEM3D_Stages.RemoveAt(CountryLookup.Project3D.FEM3D_Stages.Count - 1)
             Next
         End If
 
-        If IsNothing(ModelInfo.Project3D.meshes) Then
+        If IsNothing(CountryLookup.Project3D.meshes) Then
 
-            ModelInfo.Project3D.FEM3D.AdjustBoundariesFromWorldPerimeter(ModelInfo.Project3D)
-            ModelInfo.Project3D.meshes = New FeModelImporter(ModelInfo.Project3D, False, False)
+            CountryLookup.Project3D.FEM3D.AdjustBoundariesFromWorldPerimeter(CountryLookup.Project3D)
+            CountryLookup.Project3D.meshes = New FeModelImporter(CountryLookup.Project3D, False, False)
         Else
             Dim SelIndex As Integer = StageTabs.SelectedIndex
             updateGraphics(SelIndex)
@@ -137,7 +137,7 @@ Public Class FRM_3DFEM
 
         If UpdateStageTabs Then
             updateMyStageTabs()
-            MySelectedIndex = Math.Min(MySelectedIndex, ModelInfo.Project3D.MaxNumberOfStages())
+            MySelectedIndex = Math.Min(MySelectedIndex, CountryLookup.Project3D.MaxNumberOfStages())
 
         End If
         GL.LineWidth(0)
@@ -148,15 +148,15 @@ Public Class FRM_3DFEM
         GL.Enable(EnableCap.Texture2D)
         GL.EnableClientState(ArrayCap.VertexArray)
         GL.EnableClientState(ArrayCap.TextureCoordArray)
-        Select Case ModelInfo.Project3D.meshes.CurrentStage
+        Select Case CountryLookup.Project3D.meshes.CurrentStage
             Case 0
-                ModelInfo.Project3D.meshes.render3DFEMpreprocessing(MySelectedIndex)
+                CountryLookup.Project3D.meshes.render3DFEMpreprocessing(MySelectedIndex)
                 render2Dcomponents(False)
             Case 1
-                ModelInfo.Project3D.meshes.render3DFEMmesh(MySelectedIndex)
+                CountryLookup.Project3D.meshes.render3DFEMmesh(MySelectedIndex)
                 render2Dcomponents(False)
             Case 2
-                ModelInfo.Project3D.meshes.render3DFEMpost(MySelectedIndex)
+                CountryLookup.Project3D.meshes.render3DFEMpost(MySelectedIndex)
                 render2Dcomponents(True)
         End Select
 
@@ -177,23 +177,23 @@ Public Class FRM_3DFEM
         GL.Enable(EnableCap.Texture2D)
         GL.EnableClientState(ArrayCap.VertexArray)
         GL.EnableClientState(ArrayCap.TextureCoordArray)
-        Select Case ModelInfo.Project3D.meshes.CurrentStage
+        Select Case CountryLookup.Project3D.meshes.CurrentStage
             Case 0
-                ModelInfo.Project3D.meshes.update3DFEMpreprocessing(MyN)
-                ModelInfo.Project3D.meshes.render3DFEMpreprocessing(MyN)
+                CountryLookup.Project3D.meshes.update3DFEMpreprocessing(MyN)
+                CountryLookup.Project3D.meshes.render3DFEMpreprocessing(MyN)
 
             Case 1
-                ModelInfo.Project3D.meshes.update3DFEMmesh(MyN)
-                ModelInfo.Project3D.meshes.render3DFEMmesh(MyN)
+                CountryLookup.Project3D.meshes.update3DFEMmesh(MyN)
+                CountryLookup.Project3D.meshes.render3DFEMmesh(MyN)
             Case 2
-                If ModelInfo.Project3D.meshes.IsCalculated(MyN) Then
-                    ModelInfo.Project3D.meshes.update3DFEMmesh(MyN)
-                    ModelInfo.Project3D.meshes.readResults(MyN)
-                    ModelInfo.Project3D.meshes.render3DFEMpost(MyN)
+                If CountryLookup.Project3D.meshes.IsCalculated(MyN) Then
+                    CountryLookup.Project3D.meshes.update3DFEMmesh(MyN)
+                    CountryLookup.Project3D.meshes.readResults(MyN)
+                    CountryLookup.Project3D.meshes.render3DFEMpost(MyN)
                     render2Dcomponents(g, MyN, colorBar, Arial14)
                 Else
-                    ModelInfo.Project3D.meshes.update3DFEMmesh(MyN)
-                    ModelInfo.Project3D.meshes.render3DFEMmesh(MyN)
+                    CountryLookup.Project3D.meshes.update3DFEMmesh(MyN)
+                    CountryLookup.Project3D.meshes.render3DFEMmesh(MyN)
 
                 End If
 
@@ -258,7 +258,7 @@ Public Class FRM_3DFEM
         Dim colorfrom As Double, colorto As Double, reverbar As Boolean, renderBar As Boolean
         If renderPost Then
 
-            ModelInfo.Project3D.meshes.getColorBarVars(StageTabs.SelectedIndex, BarTitle, colorfrom, colorto, reverbar, renderBar)
+            CountryLookup.Project3D.meshes.getColorBarVars(StageTabs.SelectedIndex, BarTitle, colorfrom, colorto, reverbar, renderBar)
             If renderBar Then
 
                 Colorbar = New colorbarGraphics3D(Arial14, BarTitle, colorfrom, colorto, 0.69 * GraphicsView.Width,
@@ -275,7 +275,7 @@ Public Class FRM_3DFEM
                 Colorbar.rendertext()
             End If
 
-            ModelInfo.Project3D.meshes.RenderAdditionalInfoTopLeft(0, 0.69 * GraphicsView.Width, 0.248 * GraphicsView.Height)
+            CountryLookup.Project3D.meshes.RenderAdditionalInfoTopLeft(0, 0.69 * GraphicsView.Width, 0.248 * GraphicsView.Height)
         End If
 
 
@@ -294,7 +294,7 @@ Public Class FRM_3DFEM
         Dim BarTitle As String = ""
         Dim colorfrom As Double, colorto As Double, reverbar As Boolean, renderBar As Boolean
 
-        ModelInfo.Project3D.meshes.getColorBarVars(MyN, BarTitle, colorfrom, colorto, reverbar, renderBar)
+        CountryLookup.Project3D.meshes.getColorBarVars(MyN, BarTitle, colorfrom, colorto, reverbar, renderBar)
 
         If renderBar Then
 
@@ -344,22 +344,22 @@ Public Class FRM_3DFEM
             MyN = StageTabs.SelectedIndex
         End If
 
-        If Not IsNothing(ModelInfo.Project3D.meshes) Then
-            If ModelInfo.Project3D.meshes.CurrentStage = 0 Then
-                ModelInfo.Project3D.meshes.update3DFEMpreprocessing(MyN)
+        If Not IsNothing(CountryLookup.Project3D.meshes) Then
+            If CountryLookup.Project3D.meshes.CurrentStage = 0 Then
+                CountryLookup.Project3D.meshes.update3DFEMpreprocessing(MyN)
 
-            ElseIf ModelInfo.Project3D.meshes.CurrentStage = 1 Then
+            ElseIf CountryLookup.Project3D.meshes.CurrentStage = 1 Then
 
-                ModelInfo.Project3D.meshes.update3DFEMmesh(MyN)
+                CountryLookup.Project3D.meshes.update3DFEMmesh(MyN)
 
-            ElseIf ModelInfo.Project3D.meshes.CurrentStage = 2 Then
+            ElseIf CountryLookup.Project3D.meshes.CurrentStage = 2 Then
 
                 ' Analisi Estatic 3D.
-                If ModelInfo.Project3D.meshes.IsCalculated(MyN) Then
-                    ModelInfo.Project3D.meshes.readResults(MyN)
-                    ModelInfo.Project3D.meshes.update3DFEMpost(MyN)
+                If CountryLookup.Project3D.meshes.IsCalculated(MyN) Then
+                    CountryLookup.Project3D.meshes.readResults(MyN)
+                    CountryLookup.Project3D.meshes.update3DFEMpost(MyN)
                 Else
-                    ModelInfo.Project3D.meshes.update3DFEMmesh(MyN)
+                    CountryLookup.Project3D.meshes.update3DFEMmesh(MyN)
                     MsgBox("Stage " & StageTabs.SelectedIndex & " has not been calculated yet.")
                 End If
 
@@ -480,7 +480,7 @@ Public Class FRM_3DFEM
     Private Sub cbx_stage_SelectedIndexChanged(ByVal a As Object, ByVal b As EventArgs) Handles StageTabs.TabIndexChanged, StageTabs.SelectedIndexChanged
         If updatefloor Then
 
-            ModelInfo.Project3D.Selected_FEM3D_Stage = StageTabs.SelectedIndex
+            CountryLookup.Project3D.Selected_FEM3D_Stage = StageTabs.SelectedIndex
             Dim SelIndex As Integer = StageTabs.SelectedIndex
             updateGraphics(SelIndex)
             StageTabs.SelectedIndex = SelIndex
@@ -495,7 +495,7 @@ Public Class FRM_3DFEM
 
 
         UpdateStageTabs = False
-        Dim max As Integer = ModelInfo.Project3D.MaxNumberOfStages()
+        Dim max As Integer = CountryLookup.Project3D.MaxNumberOfStages()
         Dim min As Integer = StageTabs.TabPages.Count - 1
 
         If max > min Then
@@ -557,7 +557,7 @@ Public Class FRM_3DFEM
 
     End Sub
     Private Sub BTN_slabResults_Click(ByVal a As Object, ByVal b As EventArgs) Handles SlabResultsItem.Click
-        Dim newSlabResultsWindow As New StressGraphForm(ModelInfo.Project3D)
+        Dim newSlabResultsWindow As New StressGraphForm(CountryLookup.Project3D)
         newSlabResultsWindow.Show()
     End Sub
 

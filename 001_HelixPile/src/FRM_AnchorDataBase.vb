@@ -65,9 +65,9 @@ Public Class FRM_AnchorDataBase
             Fult = CDbl(DataGrid.Item(6, CR).Value)
             Fy = CDbl(DataGrid.Item(7, CR).Value)
 
-            If ModelInfo.GeneralInfo.UnitSystem >= 2 Then
+            If CountryLookup.GeneralInfo.UnitSystem >= 2 Then
                 Dim U As UnitConversion
-                U = DetermineUnitConvertor(MaterialTable(1), MaterialTable(ModelInfo.GeneralInfo.UnitSystem - 1))
+                U = DetermineUnitConvertor(MaterialTable(1), MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1))
                 Di *= CM1 * U.Dx
                 Dout *= CM1 * U.Dx
                 Anet *= CM1 * U.Dx * U.Dx * CM1
@@ -75,17 +75,17 @@ Public Class FRM_AnchorDataBase
                 Tyield *= U.PoissonRatio
                 Fult *= U.DensityFactor
                 Fy *= U.DensityFactor
-                Di = Math.Round(Di, ModelInfo.Project3D.GeneralInfo.L1)
-                Dout = Math.Round(Dout, ModelInfo.Project3D.GeneralInfo.L1)
-                Anet = Math.Round(Anet, ModelInfo.Project3D.GeneralInfo.L2)
-                Tult = Math.Round(Tult, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
-                Tyield = Math.Round(Tyield, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+                Di = Math.Round(Di, CountryLookup.Project3D.GeneralInfo.L1)
+                Dout = Math.Round(Dout, CountryLookup.Project3D.GeneralInfo.L1)
+                Anet = Math.Round(Anet, CountryLookup.Project3D.GeneralInfo.L2)
+                Tult = Math.Round(Tult, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+                Tyield = Math.Round(Tyield, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 Fult = Math.Round(Fult, 2)
                 Fy = Math.Round(Fy, 2)
 
             End If
 
-            ResetALLDesignSections(ModelInfo.DesignSections)
+            ResetALLDesignSections(CountryLookup.DesignSections)
 
             Me.Hide()
 
@@ -110,7 +110,7 @@ Public Class FRM_AnchorDataBase
     End Sub
 
     Public Sub UpdateUnits()
-        If ModelInfo.GeneralInfo.UnitSystem >= 2 Then
+        If CountryLookup.GeneralInfo.UnitSystem >= 2 Then
             DataGrid.Columns(1).HeaderText = DataGrid.Columns(1).HeaderText & " (cm)"
             DataGrid.Columns(2).HeaderText = DataGrid.Columns(2).HeaderText & " (cm)"
             DataGrid.Columns(3).HeaderText = DataGrid.Columns(3).HeaderText & " (cm2)"
@@ -186,7 +186,7 @@ Public Class FRM_AnchorDataBase
 
                 Dim D As Double
 
-                If ModelInfo.GeneralInfo.UnitSystem = 1 Then
+                If CountryLookup.GeneralInfo.UnitSystem = 1 Then
                     D = CDbl(Sec(1))
                     D *= FT
                     D = Math.Round(D, 2)
@@ -241,33 +241,33 @@ Public Class FRM_AnchorDataBase
 
         Dim I3 As Integer
         I3 = 0
-        If ModelInfo.GeneralInfo.UnitSystem = 6 Then I3 = 3
+        If CountryLookup.GeneralInfo.UnitSystem = 6 Then I3 = 3
         With TB
             .Nstrands = 9
             .Dstrand = Dout
             .Dinternal = Di
             .Type = 0
             .Afree = Anet
-            .Dfix = Math.Round(CInch * .Dstrand, ModelInfo.Project3D.GeneralInfo.L1)
-            .Ixx = Math.Round(PipeI(.Dstrand, (.Dstrand - .Dinternal) / CPipeT, ModelInfo.Project3D.GeneralInfo.L4 + I3), 6 + I3)
-            .Sxx = Math.Round(PipeSxx(.Dstrand, (.Dstrand - .Dinternal) / CPipeT, ModelInfo.Project3D.GeneralInfo.L3 + I3), 6 + I3)
-            .Zxx = Math.Round(PipeZ(.Dstrand, (.Dstrand - .Dinternal) / CPipeT, ModelInfo.Project3D.GeneralInfo.L3 + I3), 6 + I3)
+            .Dfix = Math.Round(CInch * .Dstrand, CountryLookup.Project3D.GeneralInfo.L1)
+            .Ixx = Math.Round(PipeI(.Dstrand, (.Dstrand - .Dinternal) / CPipeT, CountryLookup.Project3D.GeneralInfo.L4 + I3), 6 + I3)
+            .Sxx = Math.Round(PipeSxx(.Dstrand, (.Dstrand - .Dinternal) / CPipeT, CountryLookup.Project3D.GeneralInfo.L3 + I3), 6 + I3)
+            .Zxx = Math.Round(PipeZ(.Dstrand, (.Dstrand - .Dinternal) / CPipeT, CountryLookup.Project3D.GeneralInfo.L3 + I3), 6 + I3)
             .Name = MyName
             .Telephone = TelephoneTextBox.Text
             Dim FySel As Double
             Dim S As String
             S = "Select Ultimate strength ? (else yield strength)" & vbCrLf & vbCr & "Technical data:" & vbCrLf
-            S = S & "Ultimate Strength:  " & Math.Round(Tult, 2) & ModelInfo.GeneralInfo.TF & "/m" & vbCrLf
-            S = S & "Yield Strength:  " & Math.Round(Tyield, 2) & ModelInfo.GeneralInfo.TF & "/m" & vbCrLf
+            S = S & "Ultimate Strength:  " & Math.Round(Tult, 2) & CountryLookup.GeneralInfo.TF & "/m" & vbCrLf
+            S = S & "Yield Strength:  " & Math.Round(Tyield, 2) & CountryLookup.GeneralInfo.TF & "/m" & vbCrLf
 
             If MsgBox(S, vbYesNo, "Select Failure Mode!") = vbYes Then
 
                 .Fmax = Tult
-                .Fall = Math.Round(ModelInfo.Project3D.SLF(0).AllSTR * .Fmax, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+                .Fall = Math.Round(CountryLookup.Project3D.SLF(0).AllSTR * .Fmax, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 FySel = Fult
             Else
                 .Fmax = Tyield
-                .Fall = Math.Round(ModelInfo.Project3D.SLF(0).AllSTR * .Fmax, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+                .Fall = Math.Round(CountryLookup.Project3D.SLF(0).AllSTR * .Fmax, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 FySel = Fy
             End If
             .ManCountry = CountryTextBox.Text
@@ -276,24 +276,24 @@ Public Class FRM_AnchorDataBase
 
             Dim UB As Integer
             Dim I As Integer
-            For I = 0 To ModelInfo.Project3D.RebarSteel.GetUpperBound(0)
-                If Math.Round(ModelInfo.Project3D.RebarSteel(I).Stresses(0), 2) = Math.Round(FySel, 2) Then
+            For I = 0 To CountryLookup.Project3D.RebarSteel.GetUpperBound(0)
+                If Math.Round(CountryLookup.Project3D.RebarSteel(I).Stresses(0), 2) = Math.Round(FySel, 2) Then
                     .RebarMatIndex = I
-                    .Efree = ModelInfo.Project3D.RebarSteel(I).ElasticModulus
+                    .Efree = CountryLookup.Project3D.RebarSteel(I).ElasticModulus
                     Exit Sub
                 End If
             Next I
 
-            UB = ModelInfo.Project3D.RebarSteel.GetUpperBound(0)
+            UB = CountryLookup.Project3D.RebarSteel.GetUpperBound(0)
             UB += 1
-            ReDim Preserve ModelInfo.Project3D.RebarSteel(UB)
-            ResetMat(ModelInfo.RebarSteel(UB))
+            ReDim Preserve CountryLookup.Project3D.RebarSteel(UB)
+            ResetMat(CountryLookup.RebarSteel(UB))
 
-            ModelInfo.Project3D.RebarSteel(UB).Name = MyName & " Input"
-            ModelInfo.Project3D.RebarSteel(UB).BaseStrength = Math.Round(FySel, 2)
-            ModelInfo.Project3D.RebarSteel(UB).Stresses(0) = Math.Round(FySel, 2)
-            ModelInfo.Project3D.RebarSteel(UB).ElasticModulus = ModelInfo.Project3D.RebarSteel(0).ElasticModulus
-            .Efree = ModelInfo.Project3D.RebarSteel(UB).ElasticModulus
+            CountryLookup.Project3D.RebarSteel(UB).Name = MyName & " Input"
+            CountryLookup.Project3D.RebarSteel(UB).BaseStrength = Math.Round(FySel, 2)
+            CountryLookup.Project3D.RebarSteel(UB).Stresses(0) = Math.Round(FySel, 2)
+            CountryLookup.Project3D.RebarSteel(UB).ElasticModulus = CountryLookup.Project3D.RebarSteel(0).ElasticModulus
+            .Efree = CountryLookup.Project3D.RebarSteel(UB).ElasticModulus
             .RebarMatIndex = UB
 
 
@@ -308,15 +308,15 @@ Public Class FRM_AnchorDataBase
 
         Dim I3 As Integer
         I3 = 0
-        If ModelInfo.GeneralInfo.UnitSystem = 6 Then I3 = 3
+        If CountryLookup.GeneralInfo.UnitSystem = 6 Then I3 = 3
         With BM
             .D = Dout
             .tP = 0.5 * (.D - Di)
             .Type = 0
             .A = Anet
-            .Ixx = Math.Round(PipeI(.D, .tP, ModelInfo.Project3D.GeneralInfo.L4 + I3), 6 + I3)
-            .Sxx = Math.Round(PipeSxx(.D, .tP, ModelInfo.Project3D.GeneralInfo.L3 + I3), 6 + I3)
-            .Zxx = Math.Round(PipeZ(.D, .tP, ModelInfo.Project3D.GeneralInfo.L3 + I3), 6 + I3)
+            .Ixx = Math.Round(PipeI(.D, .tP, CountryLookup.Project3D.GeneralInfo.L4 + I3), 6 + I3)
+            .Sxx = Math.Round(PipeSxx(.D, .tP, CountryLookup.Project3D.GeneralInfo.L3 + I3), 6 + I3)
+            .Zxx = Math.Round(PipeZ(.D, .tP, CountryLookup.Project3D.GeneralInfo.L3 + I3), 6 + I3)
             .Iyy = .Ixx
             .Syy = .Sxx
             .Zyy = .Zxx
@@ -326,7 +326,7 @@ Public Class FRM_AnchorDataBase
             .rX = Math.Sqrt(.Ixx / .A)
             .rY = .rX
             .rT = .rX
-            .J = Math.Round(PipeJ(.D, .tP, ModelInfo.Project3D.GeneralInfo.L3 + I3), 6 + I3)
+            .J = Math.Round(PipeJ(.D, .tP, CountryLookup.Project3D.GeneralInfo.L3 + I3), 6 + I3)
             .Name = MyName
             .DES = MyName
             .Section = MyName
@@ -334,20 +334,20 @@ Public Class FRM_AnchorDataBase
             Dim FySel As Double
             Dim S As String
             S = ""
-            S = S & "" & Math.Round(Tult, 2) & ModelInfo.GeneralInfo.TF & ""
-            S = S & "" & Math.Round(Tyield, 2) & ModelInfo.GeneralInfo.TF & ""
+            S = S & "" & Math.Round(Tult, 2) & CountryLookup.GeneralInfo.TF & ""
+            S = S & "" & Math.Round(Tyield, 2) & CountryLookup.GeneralInfo.TF & ""
 
             If MsgBox(S, vbYesNo, "") = vbYes Then
                 .Fmax = Tult
-                .Fall = Math.Round(ModelInfo.Project3D.SLF(0).AllSTR * .Fmax, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+                .Fall = Math.Round(CountryLookup.Project3D.SLF(0).AllSTR * .Fmax, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 FySel = Fult
             Else
                 .Fmax = Tyield
-                .Fall = Math.Round(ModelInfo.Project3D.SLF(0).AllSTR * .Fmax, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+                .Fall = Math.Round(CountryLookup.Project3D.SLF(0).AllSTR * .Fmax, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
                 FySel = Fy
             End If
             .Fy = FySel
-            .E = ModelInfo.RebarSteel(1).ElasticModulus
+            .E = CountryLookup.RebarSteel(1).ElasticModulus
         End With
     End Sub
 

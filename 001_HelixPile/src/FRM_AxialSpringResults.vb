@@ -20,17 +20,17 @@ Partial Public Class FRM_AxialSpringResults
         ' Add any initialization after the InitializeComponent() call.
         AddHandler StageBox.SelectedIndexChanged, AddressOf CBX_Stage_SelectedIndexChanged
 
-        ResultsGrid.Columns(3).HeaderText = "Youngs [" & ModelInfo.GeneralInfo().l & "]"
-        ResultsGrid.Columns(4).HeaderText = "Raw Load [" & ModelInfo.GeneralInfo().b & "]"
-        UpdateDS(ModelInfo.Project3D.DesignSections)
+        ResultsGrid.Columns(3).HeaderText = "Youngs [" & CountryLookup.GeneralInfo().l & "]"
+        ResultsGrid.Columns(4).HeaderText = "Raw Load [" & CountryLookup.GeneralInfo().b & "]"
+        UpdateDS(CountryLookup.Project3D.DesignSections)
 
         StageChart.GraphControl.GraphPane.YAxis.Scale.IsReverse = True
 
-        StageChart.GraphControl.GraphPane.XAxis.Title.Text = "Spring Safety Factor FS [" & ModelInfo.GeneralInfo().b & "]"
-        StageChart.GraphControl.GraphPane.YAxis.Title.Text = "Settlements Z [" & ModelInfo.GeneralInfo().d & "]"
+        StageChart.GraphControl.GraphPane.XAxis.Title.Text = "Spring Safety Factor FS [" & CountryLookup.GeneralInfo().b & "]"
+        StageChart.GraphControl.GraphPane.YAxis.Title.Text = "Settlements Z [" & CountryLookup.GeneralInfo().d & "]"
 
-        LateralChart.GraphControl.GraphPane.XAxis.Title.Text = "Spring Safety Factor FS [" & ModelInfo.GeneralInfo().pan & "]"
-        LateralChart.GraphControl.GraphPane.YAxis.Title.Text = "Settlements Z [" & ModelInfo.GeneralInfo().b & "]"
+        LateralChart.GraphControl.GraphPane.XAxis.Title.Text = "Spring Safety Factor FS [" & CountryLookup.GeneralInfo().pan & "]"
+        LateralChart.GraphControl.GraphPane.YAxis.Title.Text = "Settlements Z [" & CountryLookup.GeneralInfo().b & "]"
 
         DesignSectionBox.SelectedIndex = nD1
         StageBox.SelectedIndex = MyN
@@ -59,11 +59,11 @@ Partial Public Class FRM_AxialSpringResults
                 ResultsGrid(0, i).Value = 0
                 ResultsGrid(1, i).Value = Math.Round(a.ZCoord(i), 2)
                 ResultsGrid(2, i).Value = a.SoilLayers(i).Name
-                ResultsGrid(3, i).Value = Math.Round(a.SoilLayers(i).E, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+                ResultsGrid(3, i).Value = Math.Round(a.SoilLayers(i).E, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
                 'qui calcolo il fattore di sicurezza come l'integrale della linea di risposta...
                 Try
-                    ResultsGrid(4, i).Value = Math.Round(a.PYResponsesP(i).Pressure(a.PYResponsesP(i).Pressure.GetUpperBound(0)), ModelInfo.Project3D.GeneralInfo.RoundingDigits + 1)
+                    ResultsGrid(4, i).Value = Math.Round(a.PYResponsesP(i).Pressure(a.PYResponsesP(i).Pressure.GetUpperBound(0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits + 1)
                 Catch ex As Exception
                     ResultsGrid(4, i).Value = "err"
                 End Try
@@ -131,7 +131,7 @@ Partial Public Class FRM_AxialSpringResults
     ''' <remarks></remarks>
     Private Sub CBX_DES_SelectedIndexChanged(a As Object, b As EventArgs) Handles DesignSectionBox.SelectedIndexChanged
         If (DesignSectionBox.SelectedIndex < 0) Then Exit Sub 'altrimenti va in avaria al caricametno del modello
-        UpdateSTG(ModelInfo.Project3D.DesignSections(DesignSectionBox.SelectedIndex))
+        UpdateSTG(CountryLookup.Project3D.DesignSections(DesignSectionBox.SelectedIndex))
         StageBox.SelectedIndex = 0
     End Sub
 
@@ -154,7 +154,7 @@ Partial Public Class FRM_AxialSpringResults
     ''' <param name="b"></param>
     ''' <remarks></remarks>
     Private Sub DGV_PLATES_CellMouseClick(ByVal a As Object, ByVal b As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles PlatesGrid.CellMouseClick
-        UpdateMyGraphPlates(ModelInfo.Project3D.DesignSections)
+        UpdateMyGraphPlates(CountryLookup.Project3D.DesignSections)
     End Sub
 
     ''' <summary>
@@ -164,7 +164,7 @@ Partial Public Class FRM_AxialSpringResults
     ''' <param name="b"></param>
     ''' <remarks></remarks>
     Private Sub DGV_CellMouseClick(ByVal a As Object, ByVal b As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles ResultsGrid.CellMouseClick
-        UpdateMyGraph(ModelInfo.Project3D.DesignSections)
+        UpdateMyGraph(CountryLookup.Project3D.DesignSections)
     End Sub
 
     ''' <summary>
@@ -174,7 +174,7 @@ Partial Public Class FRM_AxialSpringResults
     ''' <param name="b"></param>
     ''' <remarks></remarks>
     Private Sub DGV_lat_CellMouseClick(ByVal a As Object, ByVal b As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles LateralGrid.CellMouseClick
-        UpdateMyGraph_lat(ModelInfo.Project3D.DesignSections)
+        UpdateMyGraph_lat(CountryLookup.Project3D.DesignSections)
     End Sub
 
     ''' <summary>
@@ -356,15 +356,15 @@ Partial Public Class FRM_AxialSpringResults
 
         If AxialOnXCheck.Checked = True Then
             StageChart.GraphControl.GraphPane.YAxis.Scale.IsReverse = False
-            StageChart.GraphControl.GraphPane.YAxis.Title.Text = "Spring Safety Factors FS [" & ModelInfo.GeneralInfo().b & "]"
-            StageChart.GraphControl.GraphPane.XAxis.Title.Text = "Settlements Z [" & ModelInfo.GeneralInfo().d & "]"
+            StageChart.GraphControl.GraphPane.YAxis.Title.Text = "Spring Safety Factors FS [" & CountryLookup.GeneralInfo().b & "]"
+            StageChart.GraphControl.GraphPane.XAxis.Title.Text = "Settlements Z [" & CountryLookup.GeneralInfo().d & "]"
         Else
             StageChart.GraphControl.GraphPane.YAxis.Scale.IsReverse = True
-            StageChart.GraphControl.GraphPane.XAxis.Title.Text = "Spring Safety Factors FS [" & ModelInfo.GeneralInfo().b & "]"
-            StageChart.GraphControl.GraphPane.YAxis.Title.Text = "Settlements Z [" & ModelInfo.GeneralInfo().d & "]"
+            StageChart.GraphControl.GraphPane.XAxis.Title.Text = "Spring Safety Factors FS [" & CountryLookup.GeneralInfo().b & "]"
+            StageChart.GraphControl.GraphPane.YAxis.Title.Text = "Settlements Z [" & CountryLookup.GeneralInfo().d & "]"
         End If
 
-        UpdateMyGraph(ModelInfo.Project3D.DesignSections)
+        UpdateMyGraph(CountryLookup.Project3D.DesignSections)
 
     End Sub
 
@@ -378,15 +378,15 @@ Partial Public Class FRM_AxialSpringResults
 
         If AxialOnPlatesCheck.Checked = False Then
             PlatesChart.GraphControl.GraphPane.YAxis.Scale.IsReverse = True
-            PlatesChart.GraphControl.GraphPane.YAxis.Title.Text = "Plates Safety Factors FS [" & ModelInfo.GeneralInfo().b & "]"
-            PlatesChart.GraphControl.GraphPane.XAxis.Title.Text = "Settlements Z [" & ModelInfo.GeneralInfo().d & "]"
+            PlatesChart.GraphControl.GraphPane.YAxis.Title.Text = "Plates Safety Factors FS [" & CountryLookup.GeneralInfo().b & "]"
+            PlatesChart.GraphControl.GraphPane.XAxis.Title.Text = "Settlements Z [" & CountryLookup.GeneralInfo().d & "]"
         Else
             PlatesChart.GraphControl.GraphPane.YAxis.Scale.IsReverse = False
-            PlatesChart.GraphControl.GraphPane.XAxis.Title.Text = "Plates Safety Factors FS [" & ModelInfo.GeneralInfo().b & "]"
-            PlatesChart.GraphControl.GraphPane.YAxis.Title.Text = "Settlements Z [" & ModelInfo.GeneralInfo().d & "]"
+            PlatesChart.GraphControl.GraphPane.XAxis.Title.Text = "Plates Safety Factors FS [" & CountryLookup.GeneralInfo().b & "]"
+            PlatesChart.GraphControl.GraphPane.YAxis.Title.Text = "Settlements Z [" & CountryLookup.GeneralInfo().d & "]"
         End If
 
-        UpdateMyGraphPlates(ModelInfo.Project3D.DesignSections)
+        UpdateMyGraphPlates(CountryLookup.Project3D.DesignSections)
 
     End Sub
 
@@ -474,10 +474,10 @@ Partial Public Class FRM_AxialSpringResults
         d(0, b).Value = 0
         d(1, b).Value = Math.Round(a.TopElevation, 2)
         d(2, b).Value = a.StageSoilLayers(c).Name
-        d(3, b).Value = Math.Round(a.StageSoilLayers(c).E, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+        d(3, b).Value = Math.Round(a.StageSoilLayers(c).E, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
 
         Try
-            d(4, b).Value = Math.Round(a.PyResponsesTop(c).Pressure(a.PyResponsesTop(c).Pressure.GetUpperBound(0)), ModelInfo.Project3D.GeneralInfo.RoundingDigits + 1)
+            d(4, b).Value = Math.Round(a.PyResponsesTop(c).Pressure(a.PyResponsesTop(c).Pressure.GetUpperBound(0)), CountryLookup.Project3D.GeneralInfo.RoundingDigits + 1)
         Catch ex As Exception
             d(4, b).Value = "N.A."
         End Try
@@ -606,7 +606,7 @@ Partial Public Class FRM_AxialSpringResults
             control_pressed = True
         End If
         If b.KeyCode = Keys.C And control_pressed = True Then
-            pastetoClipboard_Lat(ModelInfo.Project3D.DesignSections)
+            pastetoClipboard_Lat(CountryLookup.Project3D.DesignSections)
         End If
     End Sub
 
@@ -659,7 +659,7 @@ Partial Public Class FRM_AxialSpringResults
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles CopyButton.Click
-        pastetoClipboard_Lat(ModelInfo.Project3D.DesignSections)
+        pastetoClipboard_Lat(CountryLookup.Project3D.DesignSections)
     End Sub
 
 End Class

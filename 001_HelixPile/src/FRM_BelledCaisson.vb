@@ -6,8 +6,8 @@ Public Class FRM_BelledCaisson
     Friend Sub New(ByRef pile As CodeTables.PileModel)
         InitializeComponent()
 
-        UpdateMyUnits(ModelInfo.GeneralInfo())
-        sc = CallByName(ModelInfo.NonHelicalSections(pile.Sections(pile.Sections.Count - BinaryResources.GetInt(0)).NonHelicalIndex), TextDecoder.Decode("", 59576), CallType.Get, New Object(BinaryResources.GetInt(1) - 1) {}) * ModelInfo.GeneralInfo().Span
+        UpdateMyUnits(CountryLookup.GeneralInfo())
+        sc = CallByName(CountryLookup.NonHelicalSections(pile.Sections(pile.Sections.Count - BinaryResources.GetInt(0)).NonHelicalIndex), TextDecoder.Decode("", 59576), CallType.Get, New Object(BinaryResources.GetInt(1) - 1) {}) * CountryLookup.GeneralInfo().Span
         oBC = pile
 
 

@@ -25,12 +25,12 @@ Public Class FRM_Bench
         InitFormLocale()
         Me.m_iSectCur1 = nSectionCur1
         Dim Bench As Double
-        Me.m_iSectCur1 = SummaryTableBuilder.GetMyDSparent(ModelInfo.DesignSections(), Me.m_iSectCur1)
+        Me.m_iSectCur1 = SummaryTableBuilder.GetMyDSparent(CountryLookup.DesignSections(), Me.m_iSectCur1)
 
         Me.mw = nW1
         Update_BenchForm(MyN, NumericConstants.GetDouble(88), IsLeft, MyType, nW1)
         Try
-            If SoilSpringSetup.SingleStageSurfaceAlpha(Bench, ModelInfo.DesignSections(nSectionCur1).Stages(MyN), IsLeft) Then
+            If SoilSpringSetup.SingleStageSurfaceAlpha(Bench, CountryLookup.DesignSections(nSectionCur1).Stages(MyN), IsLeft) Then
                 Me.AngleTextBox.Text = Math.Round(Bench * NumericConstants.GetDouble(90) / NumericConstants.GetDouble(10), 3)
             End If
         Catch ex As Exception
@@ -38,15 +38,15 @@ Public Class FRM_Bench
 
         mb = IsLeft
         mt = MyType
-        mright = ModelInfo.DesignSections(Me.m_iSectCur1).ProjectInfo.Right
+        mright = CountryLookup.DesignSections(Me.m_iSectCur1).ProjectInfo.Right
         Me.StageStartTextBox.Text = 0
-        Me.StageCountTextBox.Text = ModelInfo.DesignSections(Me.m_iSectCur1).Stages.Count - 1
-        md = ModelInfo.DesignSections(Me.m_iSectCur1).ProjectInfo.Top
-        mc = ModelInfo.DesignSections(Me.m_iSectCur1).ProjectInfo.Bottom
+        Me.StageCountTextBox.Text = CountryLookup.DesignSections(Me.m_iSectCur1).Stages.Count - 1
+        md = CountryLookup.DesignSections(Me.m_iSectCur1).ProjectInfo.Top
+        mc = CountryLookup.DesignSections(Me.m_iSectCur1).ProjectInfo.Bottom
         Me.ShowDialog()
         If ok Then
             GetBenchVals(MyN, IsLeft, nW1)
-            SummaryTableBuilder.ExamineAllLinks(Me.m_iSectCur1, ModelInfo.DesignSections())
+            SummaryTableBuilder.ExamineAllLinks(Me.m_iSectCur1, CountryLookup.DesignSections())
         End If
 
         MyBase.Dispose()
@@ -58,8 +58,8 @@ Public Class FRM_Bench
         Me.SlopeRightRadio.Checked = True
         Dim z As Integer
         Dim zu As Double
-        z = ModelInfo.DesignSections(Me.m_iSectCur1).Stages(MyN).LeftSurface.GetUpperBound(0)
-        zu = ModelInfo.DesignSections(Me.m_iSectCur1).Stages(MyN).LeftSurface(z).Y
+        z = CountryLookup.DesignSections(Me.m_iSectCur1).Stages(MyN).LeftSurface.GetUpperBound(0)
+        zu = CountryLookup.DesignSections(Me.m_iSectCur1).Stages(MyN).LeftSurface(z).Y
         Me.SlopeLeftRadio.Enabled = False
         Me.ZTextBox.Text = zu
         Me.ZbTextBox.Text = zu + NumericConstants.GetDouble(85)
@@ -218,7 +218,7 @@ Public Class FRM_Bench
             sender.Text = c
             Dim tei As Integer
             tei = Me.StageCountTextBox.Text
-            tei = Math.Max(tei, ModelInfo.DesignSections(Me.m_iSectCur1).Stages.Count - 1)
+            tei = Math.Max(tei, CountryLookup.DesignSections(Me.m_iSectCur1).Stages.Count - 1)
             Dim mi As Integer = 0
             If c < mi Or c > tei Then
                 Throw New Exception(My.Resources.FRM_Bench_GiveNumberBetween & mi & My.Resources.FRM_Bench_And & tei)
@@ -237,7 +237,7 @@ Public Class FRM_Bench
             Dim c As Integer = sender.Text
             sender.Text = c
             Dim mi As Integer
-            Dim tei As Integer = ModelInfo.DesignSections(Me.m_iSectCur1).Nstages
+            Dim tei As Integer = CountryLookup.DesignSections(Me.m_iSectCur1).Nstages
             mi = Me.StageStartTextBox.Text
             mi = Math.Max(0, mi)
             If c < mi Or c > tei Then
@@ -325,7 +325,7 @@ Public Class FRM_Bench
         Dim nMax As Integer
         If Me.AllStagesRadio.Checked Then
             nmin = 0
-            nMax = ModelInfo.DesignSections(Me.m_iSectCur1).Stages.Count - 1
+            nMax = CountryLookup.DesignSections(Me.m_iSectCur1).Stages.Count - 1
         End If
         If Me.StagesRangeRadio.Checked Then
 
@@ -352,53 +352,53 @@ Public Class FRM_Bench
             A = Math.Atan(Me.HeightTextBox.Text / d)
         End If
         For i = nmin To nMax
-            x0 = ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X
-            zu = ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).Y
-            x1 = ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface.GetUpperBound(0)).X
-            zu = ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface.GetUpperBound(0)).Y
+            x0 = CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X
+            zu = CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).Y
+            x1 = CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface.GetUpperBound(0)).X
+            zu = CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface.GetUpperBound(0)).Y
 
             If Me.SlopeNoBenchRadio.Checked Then 'No bench
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface = New GraphDrawing2.DataPoint(1) {}
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X = x0
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X = ModelInfo.DesignSections(Me.m_iSectCur1).ProjectInfo.Right
-                p = ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X - ModelInfo.DesignSections(Me.m_iSectCur1).Anchors3(0).X()
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).Y = z + Math.Tan(A) * p
-                p = Math.Abs(ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X - ModelInfo.DesignSections(Me.m_iSectCur1).Anchors3(0).X())
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).Y = z + Math.Tan(A) * p
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface = New GraphDrawing2.DataPoint(1) {}
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X = x0
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X = CountryLookup.DesignSections(Me.m_iSectCur1).ProjectInfo.Right
+                p = CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X - CountryLookup.DesignSections(Me.m_iSectCur1).Anchors3(0).X()
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).Y = z + Math.Tan(A) * p
+                p = Math.Abs(CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X - CountryLookup.DesignSections(Me.m_iSectCur1).Anchors3(0).X())
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).Y = z + Math.Tan(A) * p
             End If
             If Me.SlopeBenchRadio.Checked Then 'Bench_Slope
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface = New GraphDrawing2.DataPoint(2) {}
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X = x0
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).Y = z
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).X = ModelInfo.DesignSections(Me.m_iSectCur1).ProjectInfo.Right
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).Y = z
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X = ModelInfo.DesignSections(Me.m_iSectCur1).ProjectInfo.Right - offset
-                p = Math.Abs(ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X - ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X)
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).Y = (z + Math.Tan(A) * p)
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface = New GraphDrawing2.DataPoint(2) {}
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X = x0
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).Y = z
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).X = CountryLookup.DesignSections(Me.m_iSectCur1).ProjectInfo.Right
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).Y = z
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X = CountryLookup.DesignSections(Me.m_iSectCur1).ProjectInfo.Right - offset
+                p = Math.Abs(CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X - CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X)
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).Y = (z + Math.Tan(A) * p)
             End If
             If Me.BenchRadio.Checked Then 'Bench_Normal
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface = New GraphDrawing2.DataPoint(3) {}
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(3).Y = z
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(3).X = ModelInfo.DesignSections(Me.m_iSectCur1).ProjectInfo.Right
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).Y = z
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface = New GraphDrawing2.DataPoint(3) {}
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(3).Y = z
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(3).X = CountryLookup.DesignSections(Me.m_iSectCur1).ProjectInfo.Right
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).Y = z
                 p = Math.Abs(Math.Abs((z - zb)) / Math.Abs(Math.Tan(A)))
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).X = ModelInfo.DesignSections(Me.m_iSectCur1).ProjectInfo.Right - offset
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X = ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).X - p
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).Y = zb
-                ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X = x0
-                If ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X > ModelInfo.DesignSections(Me.m_iSectCur1).Geometry.Left Then
-                    ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).Y = zb
-                    ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X = ModelInfo.DesignSections(Me.m_iSectCur1).Geometry.Left
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).X = CountryLookup.DesignSections(Me.m_iSectCur1).ProjectInfo.Right - offset
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X = CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).X - p
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).Y = zb
+                CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X = x0
+                If CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X > CountryLookup.DesignSections(Me.m_iSectCur1).Geometry.Left Then
+                    CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).Y = zb
+                    CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X = CountryLookup.DesignSections(Me.m_iSectCur1).Geometry.Left
 
                 Else
-                    ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface = New GraphDrawing2.DataPoint(2) {}
-                    ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X = ModelInfo.DesignSections(Me.m_iSectCur1).Geometry.Left
-                    ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).Y = z
-                    ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).X = ModelInfo.DesignSections(Me.m_iSectCur1).ProjectInfo.Right
-                    ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).Y = z
-                    ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X = ModelInfo.DesignSections(Me.m_iSectCur1).ProjectInfo.Right - offset
-                    p = Math.Abs(ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X - ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X)
-                    ModelInfo.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).Y = (z + Math.Tan(A) * p)
+                    CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface = New GraphDrawing2.DataPoint(2) {}
+                    CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X = CountryLookup.DesignSections(Me.m_iSectCur1).Geometry.Left
+                    CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).Y = z
+                    CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(2).X = CountryLookup.DesignSections(Me.m_iSectCur1).ProjectInfo.Right
+                    CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).Y = z
+                    CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X = CountryLookup.DesignSections(Me.m_iSectCur1).ProjectInfo.Right - offset
+                    p = Math.Abs(CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(1).X - CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).X)
+                    CountryLookup.DesignSections(Me.m_iSectCur1).Stages(i).LeftSurface(0).Y = (z + Math.Tan(A) * p)
                 End If
             End If
         Next
@@ -424,7 +424,7 @@ Public Class FRM_Bench
     End Sub
     Private Sub BTNOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
         Dim d As Integer
-        If AppState.IsCalculated Or ModelInfo.DesignSections(Me.m_iSectCur1).Stages(ModelInfo.DesignSections(Me.m_iSectCur1).CurrentStage).IsCalculated Then
+        If AppState.IsCalculated Or CountryLookup.DesignSections(Me.m_iSectCur1).Stages(CountryLookup.DesignSections(Me.m_iSectCur1).CurrentStage).IsCalculated Then
             d = MsgBox(My.Resources.Common_Warning1, MsgBoxStyle.OkCancel, My.Resources.Common_Warning2)
             If d = MsgBoxResult.Ok Then Me.ok = True
 

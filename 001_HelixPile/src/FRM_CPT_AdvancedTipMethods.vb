@@ -4,17 +4,17 @@ Public Class FRM_CPT_AdvancedTipMethods
 
     Sub New(ByRef nD As Integer, ByRef MyN As Integer)
         InitializeComponent()
-        UpdateFRM(ModelInfo.DesignSections(nD).Stages(MyN).d)
+        UpdateFRM(CountryLookup.DesignSections(nD).Stages(MyN).d)
         Me.ShowDialog()
         If getVals Then
             Dim iiIndexStart As Integer = MyN
             Dim iiIndexEnd As Integer = MyN
             If ApplyToAllCheckBox.Checked Then
                 iiIndexStart = 0
-                iiIndexEnd = ModelInfo.DesignSections(nD).Stages.Count - 1
+                iiIndexEnd = CountryLookup.DesignSections(nD).Stages.Count - 1
             End If
             For iiIndex As Integer = iiIndexStart To iiIndexEnd Step 1
-                GetFRM(ModelInfo.DesignSections(nD).Stages(iiIndex).d)
+                GetFRM(CountryLookup.DesignSections(nD).Stages(iiIndex).d)
             Next
         End If
 

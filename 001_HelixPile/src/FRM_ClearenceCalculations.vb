@@ -46,14 +46,14 @@ Public Class FRM_ClearenceCalculations
         Rv = Nothing
         PanelTopRebar.Visible = 1
         Update_Form()
-        UpdateMyUnits(ModelInfo.GeneralInfo())
+        UpdateMyUnits(CountryLookup.GeneralInfo())
         Me.ShowDialog()
         If GetVals Then
             If ValuesChanged Then
                 GetForm()
                 Tens_Index = Me.Tens_Index
                 Shear_index = Me.ShearIndex
-                UserC = Me.UserC * ModelInfo.GeneralInfo().Clearance / ModelInfo.GeneralInfo().Span
+                UserC = Me.UserC * CountryLookup.GeneralInfo().Clearance / CountryLookup.GeneralInfo().Span
             End If
 
         End If
@@ -81,8 +81,8 @@ Public Class FRM_ClearenceCalculations
         CmbRvRebar.SelectedIndex = ShearIndex
         Dim RtopStr As String = CmbRtopRebar.SelectedItem
         Dim RvStr As String = CmbRvRebar.SelectedItem
-        Rtop = SlabDesign.RebarFrom(ModelInfo.Rebars(), RtopStr)
-        Rv = SlabDesign.RebarFrom(ModelInfo.Rebars(), RvStr)
+        Rtop = SlabDesign.RebarFrom(CountryLookup.Rebars(), RtopStr)
+        Rv = SlabDesign.RebarFrom(CountryLookup.Rebars(), RvStr)
         TxtRtopDiameter.Text = Rtop.Diameter * 0.85
         TxtRvDiameter.Text = Rv.Diameter * 0.85
 
@@ -95,8 +95,8 @@ Public Class FRM_ClearenceCalculations
         TxtResult.Text = "Press Estimate C Button"
     End Sub
     Private Sub UpdateShapeLists()
-        SlabDesign.UploadARebarCBX(CmbRtopRebar, ModelInfo.Rebars(), ShearDesign.DesignState.TS)
-        SlabDesign.UploadARebarCBX(CmbRvRebar, ModelInfo.Rebars(), ShearDesign.DesignState.TS)
+        SlabDesign.UploadARebarCBX(CmbRtopRebar, CountryLookup.Rebars(), ShearDesign.DesignState.TS)
+        SlabDesign.UploadARebarCBX(CmbRvRebar, CountryLookup.Rebars(), ShearDesign.DesignState.TS)
 
     End Sub
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles BtnOk.Click
@@ -113,8 +113,8 @@ Public Class FRM_ClearenceCalculations
     Private Sub BTN_Estimate_Click(sender As Object, e As EventArgs) Handles BtnEstimate.Click
         Dim RtopStr As String = CmbRtopRebar.SelectedItem
         Dim RvStr As String = CmbRvRebar.SelectedItem
-        Rtop = SlabDesign.RebarFrom(ModelInfo.Rebars(), RtopStr)
-        Rv = SlabDesign.RebarFrom(ModelInfo.Rebars(), RvStr)
+        Rtop = SlabDesign.RebarFrom(CountryLookup.Rebars(), RtopStr)
+        Rv = SlabDesign.RebarFrom(CountryLookup.Rebars(), RvStr)
         TxtRtopDiameter.Text = Rtop.Diameter * 0.85
         DL = TxtRtopDiameter.Text
         TxtRvDiameter.Text = Rv.Diameter * 0.85
@@ -144,7 +144,7 @@ Public Class FRM_ClearenceCalculations
         Dim Tens_Index = CmbRtopRebar.SelectedIndex
         Dim Item As String = CmbRtopRebar.SelectedItem
         If Tens_Index >= 1 Then
-            Rtop = SlabDesign.RebarFrom(ModelInfo.Rebars(), Item)
+            Rtop = SlabDesign.RebarFrom(CountryLookup.Rebars(), Item)
             TxtRtopDiameter.Text = Rtop.Diameter * 0.85
         End If
     End Sub
@@ -152,7 +152,7 @@ Public Class FRM_ClearenceCalculations
         Dim ShearSelIndex = CmbRvRebar.SelectedIndex
         Dim Item As String = CmbRvRebar.SelectedItem
         If ShearSelIndex >= 1 Then
-            Rv = SlabDesign.RebarFrom(ModelInfo.Rebars(), Item)
+            Rv = SlabDesign.RebarFrom(CountryLookup.Rebars(), Item)
             TxtRvDiameter.Text = Rv.Diameter * 0.85
         End If
     End Sub

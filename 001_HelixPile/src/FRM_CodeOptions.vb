@@ -25,12 +25,12 @@ Public Class FRM_CodeOptions
         For j = 0 To TimberDesignModule.TimberDesignCodes.Count - 1
             Me.SupportCodeCombo.Items.Add(TimberDesignModule.TimberDesignCodes(j).Name)
         Next
-        Me.ConcCodeCombo.SelectedIndex = ModelInfo.DesignSections(nDES).ConcCodeIndex
-        Me.SupportCodeCombo.SelectedIndex = ModelInfo.DesignSections(nDES).ae
+        Me.ConcCodeCombo.SelectedIndex = CountryLookup.DesignSections(nDES).ConcCodeIndex
+        Me.SupportCodeCombo.SelectedIndex = CountryLookup.DesignSections(nDES).ae
 
         Dim nCode As Integer
         For i = 0 To nus.GetUpperBound(0)
-            If nus(i) = ModelInfo.DesignSections(nDES).SteelCodeIndex Then nCode = i
+            If nus(i) = CountryLookup.DesignSections(nDES).SteelCodeIndex Then nCode = i
         Next
         Me.SteelCodeCombo.SelectedIndex = nCode
         Me.ShowDialog()
@@ -39,15 +39,15 @@ Public Class FRM_CodeOptions
             Dim mCode As Integer = nus(Me.SteelCodeCombo.SelectedIndex)
             Dim nCode2 As Integer = mCode
             If mCode = 0 Then nCode2 = 17
-            For i = 0 To ModelInfo.DesignSections.GetUpperBound(0)
-                ModelInfo.DesignSections(i).ConcCodeIndex = nIndx
-                ModelInfo.DesignSections(i).MySupportConcCodeALL = nIndx
-                ModelInfo.DesignSections(i).MySupportConcCodeULT = nIndx
-                ModelInfo.DesignSections(i).MySteelCode = mCode
-                ModelInfo.DesignSections(i).SteelCodeIndex = mCode
-                ModelInfo.DesignSections(i).MySupportSteelCodeALL = mCode
-                ModelInfo.DesignSections(i).MySupportSteelCodeULT = nCode2
-                ModelInfo.DesignSections(i).ae = Me.SupportCodeCombo.SelectedIndex
+            For i = 0 To CountryLookup.DesignSections.GetUpperBound(0)
+                CountryLookup.DesignSections(i).ConcCodeIndex = nIndx
+                CountryLookup.DesignSections(i).MySupportConcCodeALL = nIndx
+                CountryLookup.DesignSections(i).MySupportConcCodeULT = nIndx
+                CountryLookup.DesignSections(i).MySteelCode = mCode
+                CountryLookup.DesignSections(i).SteelCodeIndex = mCode
+                CountryLookup.DesignSections(i).MySupportSteelCodeALL = mCode
+                CountryLookup.DesignSections(i).MySupportSteelCodeULT = nCode2
+                CountryLookup.DesignSections(i).ae = Me.SupportCodeCombo.SelectedIndex
             Next
         End If
 

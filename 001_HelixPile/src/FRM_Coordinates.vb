@@ -14,7 +14,7 @@ Public Class FRM_Coordinates
         InitializeComponent()
         InitFormLocale()
         nSectionCur = nSectionCur1          ' allocate here section index to nSection because form is initialized first then called with this constructor.
-        nSectionCur = SummaryTableBuilder.GetMyDSparent(ModelInfo.DesignSections, nSectionCur)
+        nSectionCur = SummaryTableBuilder.GetMyDSparent(CountryLookup.DesignSections, nSectionCur)
         Me.Xmin = Xmin
         Me.Xmax = Xmax
         Me.Zmin = Zmin
@@ -26,12 +26,12 @@ Public Class FRM_Coordinates
         RePoint = InPoint
         TXT_X.Enabled = EnableX
         TXT_Z.Enabled = EnableZ
-        lbl_X.Text = ModelInfo.GeneralInfo.pan
-        lbl_Z.Text = ModelInfo.GeneralInfo.pan
+        lbl_X.Text = CountryLookup.GeneralInfo.pan
+        lbl_Z.Text = CountryLookup.GeneralInfo.pan
         ShowDialog()
         If GetValues Then
             Xpp = RePoint.X : Ypp = RePoint.Y
-            SummaryTableBuilder.ExamineAllLinks(nSectionCur, ModelInfo.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(nSectionCur, CountryLookup.DesignSections)
         End If
     End Sub
 
@@ -97,7 +97,7 @@ Public Class FRM_Coordinates
             Select Case My_MsgBoxResults4
                 Case MsgBoxResult.Yes
                     RePoint.X = TXT_X.Text : RePoint.Y = TXT_Z.Text
-                    ModelInfo.DesignSections(nSectionCur).Stages(ModelInfo.DesignSections(nSectionCur).CurrentStage).IsCalculated = False : ModelInfo.DesignSections(nSectionCur).IsCalculated = False
+                    CountryLookup.DesignSections(nSectionCur).Stages(CountryLookup.DesignSections(nSectionCur).CurrentStage).IsCalculated = False : CountryLookup.DesignSections(nSectionCur).IsCalculated = False
                 Case Else
                     RePoint.X = TXT_X.Text : RePoint.Y = TXT_Z.Text
             End Select

@@ -45,7 +45,7 @@ Public Class FRM_CustomPressures
             Catch ex As Exception
                 MsgBox(ex.ToString, MsgBoxStyle.OkOnly, AppState.AppTitle2 & ". InitializeSLDATA")
             End Try
-            Call SummaryTableBuilder.ExamineAllLinks(LastLinkNum, ModelInfo.Project3D.DesignSections)
+            Call SummaryTableBuilder.ExamineAllLinks(LastLinkNum, CountryLookup.Project3D.DesignSections)
         End If
     End Sub
     '*******************************************************************************
@@ -56,8 +56,8 @@ Public Class FRM_CustomPressures
         Dim cnt As Integer
         Dim column, column1 As DataColumn
         column = New DataColumn() : column1 = New DataColumn()
-        column.ColumnName = iPan & ModelInfo.Project3D.GeneralInfo.pan & "s"
-        column1.ColumnName = iTheHeight & ModelInfo.Project3D.GeneralInfo.UnitName & "s"
+        column.ColumnName = iPan & CountryLookup.Project3D.GeneralInfo.pan & "s"
+        column1.ColumnName = iTheHeight & CountryLookup.Project3D.GeneralInfo.UnitName & "s"
         column.DataType = System.Type.GetType("System.Double", True)
         column1.DataType = System.Type.GetType("System.Double", True)
         column.DefaultValue = 0 : column1.DefaultValue = 0

@@ -10,36 +10,36 @@ Partial Public Class FRM_DCP
         AddHandler BtnInsertPoint.Click, AddressOf BTNinsert_Click
         AddHandler DialogImport.FileOk, AddressOf OpenFileDialog1_Ok
 
-        If ModelInfo.Project3D.DCP_Records.Count > 0 Then
-            Dim nn As Integer = ModelInfo.Project3D.DCP_Records.Count - 1
+        If CountryLookup.Project3D.DCP_Records.Count > 0 Then
+            Dim nn As Integer = CountryLookup.Project3D.DCP_Records.Count - 1
             If nn >= 0 Then
                 ReDim DCPindex_To_DSindex(nn)
-                For i As Integer = 0 To ModelInfo.Project3D.DCP_Records.Count - 1
+                For i As Integer = 0 To CountryLookup.Project3D.DCP_Records.Count - 1
                     DCPindex_To_DSindex(i) = i
                     Layers.Add(New SoilPileModels.BoreholeData)
-                    ModelInfo.Project3D.DCP_Records(i).CopyTo(Layers(i))
-                    ListLayers.Items.Add(ModelInfo.Project3D.DCP_Records(i).Name)
+                    CountryLookup.Project3D.DCP_Records(i).CopyTo(Layers(i))
+                    ListLayers.Items.Add(CountryLookup.Project3D.DCP_Records(i).Name)
                 Next
                 ListLayers.SelectedIndex = Math.Max(iRec, 0)
             End If
         End If
         EnableBoxes(Layers)
-        LabelTopElevationUnit.Text = ModelInfo.GeneralInfo().DCP_Unit
+        LabelTopElevationUnit.Text = CountryLookup.GeneralInfo().DCP_Unit
 
         ShowDialog()
 
         If GetValues Then
             If Layers.Count > 0 Then
                 Dim n As Integer = Layers.Count - 1
-                ModelInfo.Project3D.DCP_Records.Clear()
+                CountryLookup.Project3D.DCP_Records.Clear()
                 For i As Integer = 0 To n
-                    ModelInfo.Project3D.DCP_Records.Add(New SoilPileModels.BoreholeData)
-                    Layers(i).CopyTo(ModelInfo.Project3D.DCP_Records(i))
+                    CountryLookup.Project3D.DCP_Records.Add(New SoilPileModels.BoreholeData)
+                    Layers(i).CopyTo(CountryLookup.Project3D.DCP_Records(i))
                 Next
             Else
-                ModelInfo.Project3D.DCP_Records.Clear()
+                CountryLookup.Project3D.DCP_Records.Clear()
             End If
-            ExamineDSforDCP(ModelInfo.DesignSections(), DCPindex_To_DSindex)
+            ExamineDSforDCP(CountryLookup.DesignSections(), DCPindex_To_DSindex)
         End If
     End Sub
 #Region "Layers"
@@ -86,7 +86,7 @@ Partial Public Class FRM_DCP
 
         nB = Layers.Count - 1
         DCPindex_To_DSindex(nB) = -1
-        Layers(nB).TopEL = ModelInfo.Project3D.Borings(ModelInfo.DesignSections(AppState.ActiveDesignKey).BoringIndex).Z
+        Layers(nB).TopEL = CountryLookup.Project3D.Borings(CountryLookup.DesignSections(AppState.ActiveDesignKey).BoringIndex).Z
         If nB > 0 Then
             Call Layers(nB - 1).CopyTo(Layers(nB))
             Layers(nB).Points.Clear()
@@ -186,7 +186,7 @@ Partial Public Class FRM_DCP
         Dim nr As Integer = GridPoints.Rows.Count + 176
         Dim i As Integer
         Dim zud As Double = Math.Round(2 * 1601 / 1000, 3)
-        If ModelInfo.GeneralInfo().UnitSystem > 1 Then zud = 0.05
+        If CountryLookup.GeneralInfo().UnitSystem > 1 Then zud = 0.05
         Try
             Layers(ix).Points.Add(New SoilPileModels.SptPoint)
             GridLoaded = False

@@ -6,14 +6,14 @@ Public Class FRM_DuctileIronPiles
 
         InitializeComponent()
 
-        UpdateDataGrid(PilesGrid, ModelInfo.Project3D.GeneralInfo)
+        UpdateDataGrid(PilesGrid, CountryLookup.Project3D.GeneralInfo)
 
         Me.ShowDialog()
 
 
         If GetVALS Then
             'Return Vals
-            RetVals = GridRowToBeam(PilesGrid.CurrentRow.Index, PilesGrid, ModelInfo.Project3D.GeneralInfo)
+            RetVals = GridRowToBeam(PilesGrid.CurrentRow.Index, PilesGrid, CountryLookup.Project3D.GeneralInfo)
         End If
 
 

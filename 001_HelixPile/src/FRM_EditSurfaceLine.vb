@@ -37,7 +37,7 @@ Public Class FRM_EditSurfaceLine
         CHORD2 = CallByName(CallByName(DS, StringResources.Decode("", 57442), CallType.Get), StringResources.Decode("", 58849), CallType.Get)
         CHORD1 = CallByName(CallByName(DS, StringResources.Decode("", 57442), CallType.Get), StringResources.Decode("", 58685), CallType.Get)
         Me.nDES = nDES
-        Me.nDES = SummaryTableBuilder.GetMyDSparent(ModelInfo.DesignSections(), Me.nDES)
+        Me.nDES = SummaryTableBuilder.GetMyDSparent(CountryLookup.DesignSections(), Me.nDES)
         Me.iST1 = iST1
 
         If EditedLine.GeneralType = 1 Then
@@ -47,8 +47,8 @@ Public Class FRM_EditSurfaceLine
             OcrGroup.Dock = DockStyle.Fill
 
             Dim i As Integer
-            For i = 0 To ModelInfo.Project3D.Anchorages.Count - 1
-                ItemComboBox.Items.Add(ModelInfo.Project3D.Anchorages(i).Name)
+            For i = 0 To CountryLookup.Project3D.Anchorages.Count - 1
+                ItemComboBox.Items.Add(CountryLookup.Project3D.Anchorages(i).Name)
             Next i
 
 
@@ -112,7 +112,7 @@ Public Class FRM_EditSurfaceLine
             End If
 
             EditedLine.Copy(EditedLine, SLINE)
-            SummaryTableBuilder.ExamineAllLinks(Me.nDES, ModelInfo.DesignSections())
+            SummaryTableBuilder.ExamineAllLinks(Me.nDES, CountryLookup.DesignSections())
 
         End If
 

@@ -12,7 +12,7 @@ Public Class FRM_ExternalLoadImporter
 
         ' Add any initialization after the InitializeComponent() call.
 
-        InitDGV(ModelInfo.Project3D.GeneralInfo, ModelInfo.Project3D)
+        InitDGV(CountryLookup.Project3D.GeneralInfo, CountryLookup.Project3D)
 
         Me.Data = Dataz.Clone
 
@@ -214,7 +214,7 @@ Public Class FRM_ExternalLoadImporter
         Me.Data.FilePath = PathTextBox.Text
         Me.Data.TYPE = TypeComboBox.SelectedIndex
 
-        LoadImportService.ImportLoads(ModelInfo.Project3D, Me.Data, True, False, False)
+        LoadImportService.ImportLoads(CountryLookup.Project3D, Me.Data, True, False, False)
 
         LoadsGrid.Rows.Clear()
 
@@ -253,12 +253,12 @@ Public Class FRM_ExternalLoadImporter
     End Sub
 
     Private Sub CHK_PassAlltoSingleMat_CheckedChanged(sender As Object, e As EventArgs) Handles PassAllCheckBox.Click
-        Dim MAXDS As Integer = ModelInfo.Project3D.DesignSections.GetUpperBound(0)
+        Dim MAXDS As Integer = CountryLookup.Project3D.DesignSections.GetUpperBound(0)
         Dim ALL As Boolean = True
         Dim SECIND As Integer = 0
 
         If MAXDS = 0 Then
-            If ModelInfo.Project3D.DesignSections(0).ModelType = 0 Then
+            If CountryLookup.Project3D.DesignSections(0).ModelType = 0 Then
                 If MsgBox("Assign all loads to the design section?", MsgBoxStyle.YesNo, AppState.AppTitle + " - Material") = MsgBoxResult.Yes Then
                     ALL = False
                     SECIND = 0
@@ -274,13 +274,13 @@ Public Class FRM_ExternalLoadImporter
             Else
                 ALL = False
 
-                Dim DSLIST As List(Of String) = ModelInfo.Project3D.ReturnListOfDesignSectionNames
+                Dim DSLIST As List(Of String) = CountryLookup.Project3D.ReturnListOfDesignSectionNames
                 Dim ff As New FRM_SelectFromList(DSLIST, SECIND, "Select Design Section Name")
                 If ff.val < 0 Then Exit Sub
 
 
                 SECIND = ff.val
-                SECIND = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, SECIND)
+                SECIND = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, SECIND)
 
             End If
         End If

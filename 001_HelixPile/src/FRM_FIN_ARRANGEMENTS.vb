@@ -7,9 +7,9 @@ Public Class FRM_FIN_ARRANGEMENTS
         L = PileFinModule.PileFinArrangement.CloneList(Confis)
 
         'Carga los tipos de diseño de aletamientos del modelo de pilote:
-        Call UpdateConfigSelect(ModelInfo.Project3D.PileFinConfigs)
+        Call UpdateConfigSelect(CountryLookup.Project3D.PileFinConfigs)
 
-        NameColumn.HeaderText += "-" + ModelInfo.Project3D.GeneralInfo.Pan + "°"
+        NameColumn.HeaderText += "-" + CountryLookup.Project3D.GeneralInfo.Pan + "°"
 
         'Actualiza el dataview de tipos de diseño
         Call UpdateDGV(L)
@@ -36,8 +36,8 @@ Public Class FRM_FIN_ARRANGEMENTS
             CLAY = L(L.Count - 1).Clone
             CLAY.Offset = L(L.Count - 1).Offset + 60
 
-        ElseIf ModelInfo.Project3D.PileFinConfigs.Count > 0 Then
-            CLAY.ConfigTag = ModelInfo.Project3D.PileFinConfigs(0).TAG 'Selecciona la primera zona disponible
+        ElseIf CountryLookup.Project3D.PileFinConfigs.Count > 0 Then
+            CLAY.ConfigTag = CountryLookup.Project3D.PileFinConfigs(0).TAG 'Selecciona la primera zona disponible
         End If
         L.Add(CLAY)
         ArrangementsGrid.Rows.Add()
@@ -79,7 +79,7 @@ Public Class FRM_FIN_ARRANGEMENTS
             ArrangementsGrid.Item(1, i).Value = 0
         End If
         ArrangementsGrid.Item(2, i).Value = c.THETA_DEG
-        Dim index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(ModelInfo.Project3D.PileFinConfigs, c.ConfigTag) 'Return the config index based on id
+        Dim index As Integer = PileFinModule.PileFinConfiguration.ReturnIndexFromTag(CountryLookup.Project3D.PileFinConfigs, c.ConfigTag) 'Return the config index based on id
         index += 1
         ArrangementsGrid.Item(3, i).Value = ConfigColumn.Items.Item(index) 'Use index + 1 because the first item is "None"
         ArrangementsGrid.Item(4, i).Value = "+"
@@ -98,9 +98,9 @@ Public Class FRM_FIN_ARRANGEMENTS
         Dim columnIndex As Integer = e.ColumnIndex
         If columnIndex = 4 Then
             'Create and select new config
-            If New FRM_PileFins(ModelInfo.Project3D.PileFinConfigs, -1).GetVals Then
+            If New FRM_PileFins(CountryLookup.Project3D.PileFinConfigs, -1).GetVals Then
                 'Actualiza la tabla:
-                Call UpdateConfigSelect(ModelInfo.Project3D.PileFinConfigs)
+                Call UpdateConfigSelect(CountryLookup.Project3D.PileFinConfigs)
                 For i = 0 To L.Count - 1
                     Call UpdateDGVrow(i, L(i))
                 Next
@@ -142,7 +142,7 @@ Public Class FRM_FIN_ARRANGEMENTS
                             If i = 0 Then 'NONE
                                 L(RowIndex).ConfigTag = ""
                             Else
-                                L(RowIndex).ConfigTag = ModelInfo.Project3D.PileFinConfigs(i - 1).TAG
+                                L(RowIndex).ConfigTag = CountryLookup.Project3D.PileFinConfigs(i - 1).TAG
                             End If
                         End If
                     Next

@@ -13,8 +13,8 @@ Public Class FRM_HelicalTableResults
         MynDES = MynDES
 
         nDES = MynDES
-        For item As Integer = 0 To ModelInfo.DesignSections.GetUpperBound(0)
-            DesignSectionComboBox.Items.Add(item & " . Section " & ModelInfo.DesignSections(item).Name)
+        For item As Integer = 0 To CountryLookup.DesignSections.GetUpperBound(0)
+            DesignSectionComboBox.Items.Add(item & " . Section " & CountryLookup.DesignSections(item).Name)
         Next
         Me.DesignSectionComboBox.SelectedIndex = nDES
 
@@ -27,13 +27,13 @@ Public Class FRM_HelicalTableResults
     Private Sub CBX_DS_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DesignSectionComboBox.SelectedIndexChanged
 
         Me.StageComboBox.Items.Clear()
-        For item As Integer = 0 To ModelInfo.DesignSections(Me.DesignSectionComboBox.SelectedIndex).Stages.Count - 1
-            Me.StageComboBox.Items.Add(ModelInfo.DesignSections(Me.DesignSectionComboBox.SelectedIndex).Stages(item).Name)
+        For item As Integer = 0 To CountryLookup.DesignSections(Me.DesignSectionComboBox.SelectedIndex).Stages.Count - 1
+            Me.StageComboBox.Items.Add(CountryLookup.DesignSections(Me.DesignSectionComboBox.SelectedIndex).Stages(item).Name)
         Next
 
         Me.StageComboBox.SelectedIndex = 0
 
-        Call UpdateCBXpileCaps(ModelInfo.DesignSections(Me.DesignSectionComboBox.SelectedIndex))
+        Call UpdateCBXpileCaps(CountryLookup.DesignSections(Me.DesignSectionComboBox.SelectedIndex))
 
     End Sub
     Private Sub UpdateCBXpileCaps(ByRef section As SummaryTableBuilder.DesignSection)
@@ -77,9 +77,9 @@ Public Class FRM_HelicalTableResults
         Me.MyN = Me.StageComboBox.SelectedIndex
         Dim iiiPC As Integer = Me.PileComboBox.SelectedIndex
         Dim iiiPILE As Integer = Me.PileCapComboBox.SelectedIndex
-        Call Update_DGV_StressPoints(ModelInfo.DesignSections(Me.nDES), Me.StressPointsGrid, Me.MyN, iiiPC, iiiPILE)
-        Call Update_DGV_LAT(ModelInfo.DesignSections(Me.nDES), Me.LatGrid, Me.MyN, iiiPC, iiiPILE)
-        Call Update_DGV_AXIAL(ModelInfo.DesignSections(Me.nDES), Me.AxialGrid, Me.MyN, 0, 0)
+        Call Update_DGV_StressPoints(CountryLookup.DesignSections(Me.nDES), Me.StressPointsGrid, Me.MyN, iiiPC, iiiPILE)
+        Call Update_DGV_LAT(CountryLookup.DesignSections(Me.nDES), Me.LatGrid, Me.MyN, iiiPC, iiiPILE)
+        Call Update_DGV_AXIAL(CountryLookup.DesignSections(Me.nDES), Me.AxialGrid, Me.MyN, 0, 0)
 
     End Sub
 
@@ -142,7 +142,7 @@ Public Class FRM_HelicalTableResults
         If iFC < 0 Then Exit Sub
         Dim iPILE As Integer = 0
 
-        For Each item In ModelInfo.DesignSections(iDES).Footings(iFC).Piles
+        For Each item In CountryLookup.DesignSections(iDES).Footings(iFC).Piles
             iPILE += 1
             Me.PileCapComboBox.Items.Add(iPILE & ". Pile " & item.Element.PileModel.Name)
         Next

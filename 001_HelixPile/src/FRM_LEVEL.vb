@@ -32,12 +32,12 @@ Public Class FRM_LEVEL
         Dim nEnd As Integer = nSECT
         If nSECT < NumericConstants.GetInt(1) Then
             nStart = NumericConstants.GetInt(1)
-            nEnd = ModelInfo.Project3D.DesignSections.GetUpperBound(NumericConstants.GetInt(1))
+            nEnd = CountryLookup.Project3D.DesignSections.GetUpperBound(NumericConstants.GetInt(1))
         End If
         For n2 = nStart To nEnd
             If Me.RadioAll.Checked Then                                     ' Applica a tutte le selezioni
                 applicavariazioneafrom = NumericConstants.GetInt(1)
-                elementi = ModelInfo.Project3D.DesignSections(n2).Stages.Count - NumericConstants.GetInt(0)
+                elementi = CountryLookup.Project3D.DesignSections(n2).Stages.Count - NumericConstants.GetInt(0)
             End If
             If Me.RadioRange.Checked Then
                 applicavariazioneafrom = FromStageBox.Text
@@ -50,17 +50,17 @@ Public Class FRM_LEVEL
             If Me.nBoring = 0 Then
                 If Me.nSoil <= NumericConstants.GetInt(1) Then
                     For myN = applicavariazioneafrom To elementi
-                        For myM = NumericConstants.GetInt(1) To ModelInfo.Project3D.DesignSections(n2).Stages(myN).nqu.GetUpperBound(NumericConstants.GetInt(1))
-                            ModelInfo.Project3D.DesignSections(n2).Stages(myN).nqu(myM).Y = tmpEL
+                        For myM = NumericConstants.GetInt(1) To CountryLookup.Project3D.DesignSections(n2).Stages(myN).nqu.GetUpperBound(NumericConstants.GetInt(1))
+                            CountryLookup.Project3D.DesignSections(n2).Stages(myN).nqu(myM).Y = tmpEL
                         Next
                     Next
                 End If
                 If Me.nSoil = NumericConstants.GetInt(3) Then
-                    UNDO_givenY = ModelInfo.Project3D.DesignSections(n2).Stages(NumericConstants.GetInt(1)).nqu(NumericConstants.GetInt(1)).Y
+                    UNDO_givenY = CountryLookup.Project3D.DesignSections(n2).Stages(NumericConstants.GetInt(1)).nqu(NumericConstants.GetInt(1)).Y
                     If tmpEL <> UNDO_givenY Then
                         applicavariazioneafrom = MsgBox("E' possibile applicare la modifica a tutto lo scavo." & vbNewLine & "La modifica si può fare anche su ogni singolo cedimento." & vbNewLine & "Si desidera regolare la quota di scavo di " & CStr(Math.Round(tmpEL - UNDO_givenY, NumericConstants.GetInt(3))) & "?" & vbNewLine & "ATTENZIONE: tutte le eventuali perforazioni fuori sezione non verranno modificate.", NumericConstants.GetInt(0), "Applicare Variazioni?")
                         If applicavariazioneafrom = NumericConstants.GetInt(0) Then
-                            SummaryTableBuilder.MOVE_ALL(NumericConstants.GetDouble(8), tmpEL - UNDO_givenY, ModelInfo.Project3D.DesignSections(n2), punti, pali, tiranti, muretti, sondaggi, strutture, carico, intaglio)
+                            SummaryTableBuilder.MOVE_ALL(NumericConstants.GetDouble(8), tmpEL - UNDO_givenY, CountryLookup.Project3D.DesignSections(n2), punti, pali, tiranti, muretti, sondaggi, strutture, carico, intaglio)
                         End If
                     End If
                 End If
@@ -68,10 +68,10 @@ Public Class FRM_LEVEL
         Next n2
         n2 = n2 - NumericConstants.GetInt(0)
         If nSECT < NumericConstants.GetInt(1) Then ' Altrimenti significa che sto facendo da RIBALTA...
-            SummaryTableBuilder.MOVE_BORINGS(ModelInfo.Project3D.Borings, NumericConstants.GetDouble(8), tmpEL - UNDO_givenY)
-            If Not ModelInfo.Project3D.DesignSections(n2).SurfaceLines Is Nothing Then
-                For i = NumericConstants.GetInt(1) To ModelInfo.Project3D.DesignSections(n2).SurfaceLines.Count - NumericConstants.GetInt(0)
-                    Call ModelInfo.Project3D.DesignSections(n2).SurfaceLines(i).Move(NumericConstants.GetDouble(8), tmpEL - UNDO_givenY)
+            SummaryTableBuilder.MOVE_BORINGS(CountryLookup.Project3D.Borings, NumericConstants.GetDouble(8), tmpEL - UNDO_givenY)
+            If Not CountryLookup.Project3D.DesignSections(n2).SurfaceLines Is Nothing Then
+                For i = NumericConstants.GetInt(1) To CountryLookup.Project3D.DesignSections(n2).SurfaceLines.Count - NumericConstants.GetInt(0)
+                    Call CountryLookup.Project3D.DesignSections(n2).SurfaceLines(i).Move(NumericConstants.GetDouble(8), tmpEL - UNDO_givenY)
                 Next
             End If
         End If
@@ -136,7 +136,7 @@ Public Class FRM_LEVEL
             i1 = CInt(a.text)
             a.text = i1
             nstages = CInt(Me.ToStageBox.Text)
-            nstages = Math.Max(nstages, ModelInfo.Project3D.DesignSections(Me.nSelezione).Nstages)
+            nstages = Math.Max(nstages, CountryLookup.Project3D.DesignSections(Me.nSelezione).Nstages)
             Dim nMin1 As Integer = NumericConstants.GetInt(1)
             Dim nMax1 As Integer = nstages
             If i1 < nMin1 Or i1 > nMax1 Then Throw New Exception(My.Resources.Value_must_be_in_the_range & CStr(nMin1) & My.Resources.And_1 & CStr(nMax1))
@@ -158,7 +158,7 @@ Public Class FRM_LEVEL
             ValidatePositiveNumber(a)
             i = CInt(a.text)
             a.text = i
-            MyL = ModelInfo.Project3D.DesignSections(Me.nSelezione).Nstages
+            MyL = CountryLookup.Project3D.DesignSections(Me.nSelezione).Nstages
             n1 = CInt(Me.FromStageBox.Text)
             n1 = Math.Max(NumericConstants.GetInt(1), n1)
             Dim nMin1 As Integer = n1
@@ -187,8 +187,8 @@ Public Class FRM_LEVEL
             End If
             If MyRes = NumericConstants.GetInt(0) Then
                 nsai = NumericConstants.GetInt(0)
-                ModelInfo.Project3D.DesignSections(Me.nSelezione).IsCalculated = NumericConstants.GetInt(1)
-                ModelInfo.Project3D.DesignSections(Me.nSelezione).Stages(ModelInfo.Project3D.DesignSections(Me.nSelezione).CurrentStage).IsCalculated = NumericConstants.GetInt(1)
+                CountryLookup.Project3D.DesignSections(Me.nSelezione).IsCalculated = NumericConstants.GetInt(1)
+                CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(CountryLookup.Project3D.DesignSections(Me.nSelezione).CurrentStage).IsCalculated = NumericConstants.GetInt(1)
             End If
         Else
             nsai = NumericConstants.GetInt(0)
@@ -218,15 +218,15 @@ Public Class FRM_LEVEL
         InitFormLocale()
         Me.nSelezione = nSectionCur1 ' SEZIONE CORRENTE
 
-        Me.nSelezione = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, Me.nSelezione)
+        Me.nSelezione = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, Me.nSelezione)
 
         Me.nSoil = nn
         Me.nBoring = nW
 
-        If ModelInfo.Project3D.DesignSections(Me.nSelezione).Geometry.UnitSystem = NumericConstants.GetInt(0) Then
+        If CountryLookup.Project3D.DesignSections(Me.nSelezione).Geometry.UnitSystem = NumericConstants.GetInt(0) Then
             Me.UnitLabel.Text = My.Resources.ZeroString
         Else
-            Me.UnitLabel.Text = ModelInfo.GeneralInfo.PublicDistanceMeasureUnit
+            Me.UnitLabel.Text = CountryLookup.GeneralInfo.PublicDistanceMeasureUnit
         End If
         Me.ItemList.SetItemChecked(NumericConstants.GetInt(1), NumericConstants.GetInt(0))
         Me.ItemList.SetItemChecked(NumericConstants.GetInt(0), NumericConstants.GetInt(0))
@@ -250,14 +250,14 @@ Public Class FRM_LEVEL
             Dim tmpY As Double
             Select Case Me.nSoil
                 Case 0
-                    tmpY = ModelInfo.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu(NumericConstants.GetInt(1)).Y
-                    For nP As Integer = NumericConstants.GetInt(0) To ModelInfo.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu.GetUpperBound(NumericConstants.GetInt(1))
-                        tmpY = Math.Max(ModelInfo.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu(nP).Y, tmpY)
+                    tmpY = CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu(NumericConstants.GetInt(1)).Y
+                    For nP As Integer = NumericConstants.GetInt(0) To CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu.GetUpperBound(NumericConstants.GetInt(1))
+                        tmpY = Math.Max(CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu(nP).Y, tmpY)
                     Next
                 Case -1
-                    tmpY = ModelInfo.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu(NumericConstants.GetInt(1)).Y
-                    For nP As Integer = NumericConstants.GetInt(0) To ModelInfo.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu.GetUpperBound(NumericConstants.GetInt(1))
-                        tmpY = Math.Min(ModelInfo.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu(nP).Y, tmpY)
+                    tmpY = CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu(NumericConstants.GetInt(1)).Y
+                    For nP As Integer = NumericConstants.GetInt(0) To CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu.GetUpperBound(NumericConstants.GetInt(1))
+                        tmpY = Math.Min(CountryLookup.Project3D.DesignSections(Me.nSelezione).Stages(MyN).nqu(nP).Y, tmpY)
                     Next
                 Case 2
                     Me.RadioAll.Checked = NumericConstants.GetInt(0)
@@ -310,14 +310,14 @@ Public Class FRM_LEVEL
         If nsai Then ' Significa che ho premuto su "esci con sua nSelezione"
             Dim nSectFinest As Integer = nSelezione
             If Me.nSoil = NumericConstants.GetInt(3) Then
-                If ModelInfo.Project3D.DesignSections.GetUpperBound(NumericConstants.GetInt(1)) > NumericConstants.GetInt(1) Then
+                If CountryLookup.Project3D.DesignSections.GetUpperBound(NumericConstants.GetInt(1)) > NumericConstants.GetInt(1) Then
                     If MsgBox("Rilevata presenza di superfici identificate. E' possibile applicare la modifica a tutto lo scavo." & vbNewLine & "La modifica si può fare anche su ogni singolo cedimento." & vbNewLine & "Applica la stessa variazione a tutti gli scavi in Sezione?", NumericConstants.GetInt(15), "Applicare Variazioni?") = NumericConstants.GetInt(17) Then
                         nSectFinest = -1
                     End If
                 End If
             End If
             Call GetLEVELValues(nSectFinest)
-            Call SummaryTableBuilder.ExamineAllLinks(Me.nSelezione, ModelInfo.Project3D.DesignSections)
+            Call SummaryTableBuilder.ExamineAllLinks(Me.nSelezione, CountryLookup.Project3D.DesignSections)
         End If
 
     End Sub

@@ -30,19 +30,19 @@ Partial Public Class FRM_LoadAlongPile
         Me.ShowDialog()
         If GetVals = True Then
             GetBasicFRM(L, MyN1)
-            For i As Integer = 0 To ModelInfo.DesignSections(AppState.Pnum).Stages.Count - 1
-                ModelInfo.DesignSections(AppState.Pnum).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
+            For i As Integer = 0 To CountryLookup.DesignSections(AppState.Pnum).Stages.Count - 1
+                CountryLookup.DesignSections(AppState.Pnum).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
             Next
-            ModelInfo.DesignSections(AppState.Pnum).CalculateAllLoads()
-            ExamineAllLinks(AppState.Pnum, ModelInfo.DesignSections)
+            CountryLookup.DesignSections(AppState.Pnum).CalculateAllLoads()
+            ExamineAllLinks(AppState.Pnum, CountryLookup.DesignSections)
             If Me.ChkCopyToAllSections.Checked Then
-                For j As Integer = 0 To ModelInfo.DesignSections.GetUpperBound(0)
-                    If ModelInfo.DesignSections(j).U(0).MyLoads Is Nothing Then ModelInfo.DesignSections(j).U(0).MyLoads = New LoadGroup
-                    Me.L_edit.CopyTo(ModelInfo.DesignSections(j).U(0).MyLoads)
-                    For StageCounter As Integer = 0 To ModelInfo.DesignSections(j).Stages.Count - 1
-                        ModelInfo.DesignSections(j).Stages(StageCounter).d.IncludePileWeight = CmbPileWeight.SelectedIndex
+                For j As Integer = 0 To CountryLookup.DesignSections.GetUpperBound(0)
+                    If CountryLookup.DesignSections(j).U(0).MyLoads Is Nothing Then CountryLookup.DesignSections(j).U(0).MyLoads = New LoadGroup
+                    Me.L_edit.CopyTo(CountryLookup.DesignSections(j).U(0).MyLoads)
+                    For StageCounter As Integer = 0 To CountryLookup.DesignSections(j).Stages.Count - 1
+                        CountryLookup.DesignSections(j).Stages(StageCounter).d.IncludePileWeight = CmbPileWeight.SelectedIndex
                     Next
-                    ModelInfo.DesignSections(j).CalculateAllLoads()
+                    CountryLookup.DesignSections(j).CalculateAllLoads()
                 Next
             End If
         End If
@@ -68,11 +68,11 @@ Partial Public Class FRM_LoadAlongPile
         Me.ShowDialog()
         If GetVals = True Then
             GetBasicFRM(L, MyN1)
-            For i As Integer = 0 To ModelInfo.DesignSections(AppState.Pnum).Stages.Count - 1
-                ModelInfo.DesignSections(AppState.Pnum).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
+            For i As Integer = 0 To CountryLookup.DesignSections(AppState.Pnum).Stages.Count - 1
+                CountryLookup.DesignSections(AppState.Pnum).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
             Next
-            ModelInfo.DesignSections(AppState.Pnum).CalculateAllLoads()
-            ExamineAllLinks(AppState.Pnum, ModelInfo.DesignSections)
+            CountryLookup.DesignSections(AppState.Pnum).CalculateAllLoads()
+            ExamineAllLinks(AppState.Pnum, CountryLookup.DesignSections)
         End If
     End Sub
     Private Sub SetupBasicFrm(ByRef a As Object, ByRef b As Integer)
@@ -83,22 +83,22 @@ Partial Public Class FRM_LoadAlongPile
         UpdateLoadList(Me.L_edit, Me.ListLoads)
         If L_edit.MyLoads Is Nothing = False Then Me.ListLoads.SelectedIndex = 0
         Me.PanelCoords.Visible = False
-        Me.LblCoordCaption.Text = ModelInfo.GeneralInfo.pan
-        Me.LblCoordUnitA.Text = ModelInfo.GeneralInfo.pan
+        Me.LblCoordCaption.Text = CountryLookup.GeneralInfo.pan
+        Me.LblCoordUnitA.Text = CountryLookup.GeneralInfo.pan
 
-        Me.LblUnitFx.Text = ModelInfo.GeneralInfo.b
-        Me.LblFzCaption.Text = ModelInfo.GeneralInfo.b
-        Me.LblMyCaption.Text = ModelInfo.GeneralInfo.b
+        Me.LblUnitFx.Text = CountryLookup.GeneralInfo.b
+        Me.LblFzCaption.Text = CountryLookup.GeneralInfo.b
+        Me.LblMyCaption.Text = CountryLookup.GeneralInfo.b
 
-        Me.LblMxUnit.Text = ModelInfo.GeneralInfo.r
-        Me.LblFzUnitTop.Text = ModelInfo.GeneralInfo.r
-        Me.ColFz.HeaderText = Me.ColFz.HeaderText + " Layer (" + ModelInfo.GeneralInfo.b + ")"
-        Me.ColFy.HeaderText = Me.ColFy.HeaderText + " Layer (" + ModelInfo.GeneralInfo.b + ")"
-        Me.ColFx.HeaderText = Me.ColFx.HeaderText + " Layer (" + ModelInfo.GeneralInfo.b + ")"
-        Me.ColMx.HeaderText = Me.ColMx.HeaderText + " Layer (" + ModelInfo.GeneralInfo.r + ")"
-        Me.ColMy.HeaderText = Me.ColMy.HeaderText + " Layer (" + ModelInfo.GeneralInfo.r + ")"
+        Me.LblMxUnit.Text = CountryLookup.GeneralInfo.r
+        Me.LblFzUnitTop.Text = CountryLookup.GeneralInfo.r
+        Me.ColFz.HeaderText = Me.ColFz.HeaderText + " Layer (" + CountryLookup.GeneralInfo.b + ")"
+        Me.ColFy.HeaderText = Me.ColFy.HeaderText + " Layer (" + CountryLookup.GeneralInfo.b + ")"
+        Me.ColFx.HeaderText = Me.ColFx.HeaderText + " Layer (" + CountryLookup.GeneralInfo.b + ")"
+        Me.ColMx.HeaderText = Me.ColMx.HeaderText + " Layer (" + CountryLookup.GeneralInfo.r + ")"
+        Me.ColMy.HeaderText = Me.ColMy.HeaderText + " Layer (" + CountryLookup.GeneralInfo.r + ")"
 
-        Me.CmbPileWeight.SelectedIndex = ModelInfo.DesignSections(AppState.Pnum).Stages(ModelInfo.DesignSections(AppState.Pnum).b).d.IncludePileWeight
+        Me.CmbPileWeight.SelectedIndex = CountryLookup.DesignSections(AppState.Pnum).Stages(CountryLookup.DesignSections(AppState.Pnum).b).d.IncludePileWeight
     End Sub
     Private Sub GetBasicFRM(ByRef a As Object, ByRef b As Integer)
         If L_edit.MyLoads Is Nothing = False Then
@@ -113,8 +113,8 @@ Partial Public Class FRM_LoadAlongPile
             Next
         End If
         Me.L_edit.CopyTo(a)
-        For i As Integer = 0 To ModelInfo.DesignSections(AppState.Pnum).Stages.Count - 1
-            ModelInfo.DesignSections(AppState.Pnum).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
+        For i As Integer = 0 To CountryLookup.DesignSections(AppState.Pnum).Stages.Count - 1
+            CountryLookup.DesignSections(AppState.Pnum).Stages(i).d.IncludePileWeight = CmbPileWeight.SelectedIndex
         Next
     End Sub
 
@@ -155,7 +155,7 @@ Partial Public Class FRM_LoadAlongPile
                 b.Item(3, counter).Value = A.FY(counter)
                 b.Item(4, counter).Value = A.Mx(counter)
                 b.Item(5, counter).Value = A.My(counter)
-                b.Rows(counter).HeaderCell.Value = ModelInfo.DesignSections(AppState.Pnum).Stages(counter).Name
+                b.Rows(counter).HeaderCell.Value = CountryLookup.DesignSections(AppState.Pnum).Stages(counter).Name
             Next
         End If
     End Sub

@@ -12,20 +12,20 @@ Public Class FRM_LoadTest
         AddHandler DialogOpenFile.FileOk, AddressOf OpenFileDialog1_FileOk
 
         ' Add any initialization after the InitializeComponent() call.
-        GridPoints.Columns(0).HeaderText &= " (" & ModelInfo.GeneralInfo().ForceUnit & ")"
-        GridPoints.Columns(1).HeaderText &= " (" & ModelInfo.GeneralInfo().LengthUnit & ")"
+        GridPoints.Columns(0).HeaderText &= " (" & CountryLookup.GeneralInfo().ForceUnit & ")"
+        GridPoints.Columns(1).HeaderText &= " (" & CountryLookup.GeneralInfo().LengthUnit & ")"
 
         Dim uBO As Integer
-        If ModelInfo.LoadTestRecords() Is Nothing = False Then
-            uBO = ModelInfo.LoadTestRecords().GetUpperBound(0)
+        If CountryLookup.LoadTestRecords() Is Nothing = False Then
+            uBO = CountryLookup.LoadTestRecords().GetUpperBound(0)
             If uBO >= 0 Then
                 ReDim RecIndex(uBO)
                 ReDim BL(uBO)
-                For i = 0 To ModelInfo.LoadTestRecords().GetUpperBound(0)
+                For i = 0 To CountryLookup.LoadTestRecords().GetUpperBound(0)
                     RecIndex(i) = i
                     BL(i) = New LoadTestModule.LoadTestData
-                    ModelInfo.LoadTestRecords(i).CopyTo(BL(i))
-                    ListLoadTests.Items.Add(ModelInfo.LoadTestRecords(i).Name)
+                    CountryLookup.LoadTestRecords(i).CopyTo(BL(i))
+                    ListLoadTests.Items.Add(CountryLookup.LoadTestRecords(i).Name)
                 Next
                 ListLoadTests.SelectedIndex = Math.Max(iRec, 0)
             End If
@@ -37,16 +37,16 @@ Public Class FRM_LoadTest
         If GetValues Then
             If BL Is Nothing = False Then
                 uBO = BL.GetUpperBound(0)
-                ModelInfo.Project3D.LoadTestRecords = New LoadTestModule.LoadTestData(uBO) {}
+                CountryLookup.Project3D.LoadTestRecords = New LoadTestModule.LoadTestData(uBO) {}
                 For i = 0 To uBO
-                    ModelInfo.Project3D.LoadTestRecords(i) = New LoadTestModule.LoadTestData
-                    BL(i).CopyTo(ModelInfo.LoadTestRecords(i))
+                    CountryLookup.Project3D.LoadTestRecords(i) = New LoadTestModule.LoadTestData
+                    BL(i).CopyTo(CountryLookup.LoadTestRecords(i))
                 Next
             Else
-                ModelInfo.Project3D.LoadTestRecords = Nothing
+                CountryLookup.Project3D.LoadTestRecords = Nothing
                 RecIndex = Nothing
             End If
-            Dim DS = ModelInfo.DesignSections()
+            Dim DS = CountryLookup.DesignSections()
             ExamineDSforLST(DS, RecIndex)
 
         End If
@@ -61,19 +61,19 @@ Public Class FRM_LoadTest
 
         ' Add any initialization after the InitializeComponent() call.
         Me.Text = "Lateral Load Tests"
-        ColumnY.HeaderText = "Mob Resistance (" & ModelInfo.GeneralInfo().LengthUnit & ")"
+        ColumnY.HeaderText = "Mob Resistance (" & CountryLookup.GeneralInfo().LengthUnit & ")"
 
         Dim uBO As Integer
-        If ModelInfo.LoadTestRecordsLat() Is Nothing = False Then
-            uBO = ModelInfo.LoadTestRecordsLat().GetUpperBound(0)
+        If CountryLookup.LoadTestRecordsLat() Is Nothing = False Then
+            uBO = CountryLookup.LoadTestRecordsLat().GetUpperBound(0)
             If uBO >= 0 Then
                 ReDim RecIndex(uBO)
                 ReDim BL(uBO)
-                For i = 0 To ModelInfo.LoadTestRecordsLat().GetUpperBound(0)
+                For i = 0 To CountryLookup.LoadTestRecordsLat().GetUpperBound(0)
                     RecIndex(i) = i
                     BL(i) = New LoadTestModule.LoadTestData
-                    ModelInfo.LoadTestRecordsLat(i).CopyTo(BL(i))
-                    ListLoadTests.Items.Add(ModelInfo.LoadTestRecordsLat(i).Name)
+                    CountryLookup.LoadTestRecordsLat(i).CopyTo(BL(i))
+                    ListLoadTests.Items.Add(CountryLookup.LoadTestRecordsLat(i).Name)
                 Next
                 ListLoadTests.SelectedIndex = Math.Max(iRec, 0)
             End If
@@ -85,17 +85,17 @@ Public Class FRM_LoadTest
         If GetValues Then
             If BL Is Nothing = False Then
                 uBO = BL.GetUpperBound(0)
-                ModelInfo.Project3D.LoadTestRecordsLat = New LoadTestModule.LoadTestData(uBO) {}
+                CountryLookup.Project3D.LoadTestRecordsLat = New LoadTestModule.LoadTestData(uBO) {}
                 For i = 0 To uBO
-                    ModelInfo.Project3D.LoadTestRecordsLat(i) = New LoadTestModule.LoadTestData
+                    CountryLookup.Project3D.LoadTestRecordsLat(i) = New LoadTestModule.LoadTestData
                     BL(i).IsCompressionTest = True
-                    BL(i).CopyTo(ModelInfo.Project3D.LoadTestRecordsLat(i))
+                    BL(i).CopyTo(CountryLookup.Project3D.LoadTestRecordsLat(i))
                 Next
             Else
-                ModelInfo.Project3D.LoadTestRecordsLat = Nothing
+                CountryLookup.Project3D.LoadTestRecordsLat = Nothing
                 RecIndex = Nothing
             End If
-            Dim DS = ModelInfo.DesignSections()
+            Dim DS = CountryLookup.DesignSections()
             ExamineDSforLST(DS, RecIndex)
 
         End If
@@ -290,7 +290,7 @@ Public Class FRM_LoadTest
         RowCount = RowCount + 176
 
         Dim NewValPp As Double = 60
-        If ModelInfo.GeneralInfo().UnitSystem > 1 Then NewValPp = 85
+        If CountryLookup.GeneralInfo().UnitSystem > 1 Then NewValPp = 85
 
         Try
             ReDim Preserve BL(bj).Curve.P(RowCount)

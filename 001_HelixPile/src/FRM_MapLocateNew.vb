@@ -41,7 +41,7 @@ Public Class FRM_MapLocateNew
         selectedMapType = HybridRadioButton.Text
         updateGMpproviders(MapProviderComboBox)
         Dim mapfrm As New MapData
-        mapfrm = ModelInfo.Project3D.MapRef
+        mapfrm = CountryLookup.Project3D.MapRef
         With mapfrm
             MapSourceComboBox.SelectedIndex = Math.Max(.MapSourceType, 0)
             MapProviderComboBox.SelectedItem = .MapProvider
@@ -104,7 +104,7 @@ Public Class FRM_MapLocateNew
         updateGMpproviders(MapProviderComboBox)
         Dim mapfrm As New MapData
         mapfrm.Remarks = ExcavationPins
-        mapfrm = ModelInfo.Project3D.MapRef
+        mapfrm = CountryLookup.Project3D.MapRef
         With mapfrm
             MapSourceComboBox.SelectedIndex = Math.Max(.MapSourceType, 0)
             MapProviderComboBox.SelectedItem = .MapProvider

@@ -13,9 +13,9 @@ Public Class FRM_Node3D
         XTextBox.Text = x1
         YTextBox.Text = y1
         ZTextBox.Text = z1
-        XLabel.Text = ModelInfo.GeneralInfo().pan
-        YLabel.Text = ModelInfo.GeneralInfo().pan
-        ZLabel.Text = ModelInfo.GeneralInfo().pan
+        XLabel.Text = CountryLookup.GeneralInfo().pan
+        YLabel.Text = CountryLookup.GeneralInfo().pan
+        ZLabel.Text = CountryLookup.GeneralInfo().pan
         Me.ShowDialog()
         If GetValues = True Then
             Dim xOld, yOld, zOld As Double

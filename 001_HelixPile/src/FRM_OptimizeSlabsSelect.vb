@@ -20,7 +20,7 @@ Public Class FRM_OptimizeSlabsSelect
         ' This call is required by the designer.
         InitializeComponent()
         Dim ID As Integer = AppState.ActiveDesignSectionId
-        Dim ds() As DesignSection = ModelInfo.DesignSections()
+        Dim ds() As DesignSection = CountryLookup.DesignSections()
         ID = GetMyDSparent(ds, ID)
         For I As Integer = 0 To tempS.GetUpperBound(0)
             FirstList.Items.Add(tempS(I))
@@ -29,7 +29,7 @@ Public Class FRM_OptimizeSlabsSelect
         ShowDialog()
         If GetValsB = True Then
             MyVAL = FirstList.SelectedIndex()
-            ds = ModelInfo.DesignSections()
+            ds = CountryLookup.DesignSections()
             ExamineAllLinks(ID, ds)
         End If
 
@@ -40,7 +40,7 @@ Public Class FRM_OptimizeSlabsSelect
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
         Dim ID As Integer = AppState.ActiveDesignSectionId
-        Dim ds() As DesignSection = ModelInfo.DesignSections()
+        Dim ds() As DesignSection = CountryLookup.DesignSections()
         ID = GetMyDSparent(ds, ID)
         For I As Integer = 0 To tempS.GetUpperBound(0)
             FirstList.Items.Add(tempS(I))
@@ -52,7 +52,7 @@ Public Class FRM_OptimizeSlabsSelect
         ShowDialog()
         If GetValsB = True Then
             MyVAL = FirstList.SelectedIndex()
-            ds = ModelInfo.DesignSections()
+            ds = CountryLookup.DesignSections()
             ExamineAllLinks(ID, ds)
         End If
 

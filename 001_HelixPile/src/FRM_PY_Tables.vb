@@ -8,12 +8,12 @@ Partial Public Class FRM_PY_Tables
     Public Sub New(ByRef DSindex As Integer, ByRef iST As Integer)
         InitializeComponent()
         AddHandler StageComboBox.SelectedIndexChanged, AddressOf CBX_Stage_SelectedIndexChanged
-        Dim DS = ModelInfo.DesignSections
+        Dim DS = CountryLookup.DesignSections
         UpdateDS(DS)
         SectionComboBox.SelectedIndex = DSindex
         StageComboBox.SelectedIndex = iST
-        ResultsGrid.Columns(1).HeaderText += " (" & ModelInfo.GeneralInfo.unitTable(3) & ")"
-        ResultsGrid.Columns(0).HeaderText += " (" & ModelInfo.GeneralInfo.unitTable(1) & ")"
+        ResultsGrid.Columns(1).HeaderText += " (" & CountryLookup.GeneralInfo.unitTable(3) & ")"
+        ResultsGrid.Columns(0).HeaderText += " (" & CountryLookup.GeneralInfo.unitTable(1) & ")"
         GraphPicker.showCheckVisible(False)
         GraphPicker.showPanel(False)
         ShowDialog()
@@ -30,7 +30,7 @@ Partial Public Class FRM_PY_Tables
     End Sub
     Private Sub CBX_DES_SelectedIndexChanged(sender As Object, e As EventArgs) Handles SectionComboBox.SelectedIndexChanged
         If SectionComboBox.SelectedIndex < 0 Then Exit Sub
-        UpdateSTG(ModelInfo.DesignSections(SectionComboBox.SelectedIndex))
+        UpdateSTG(CountryLookup.DesignSections(SectionComboBox.SelectedIndex))
         StageComboBox.SelectedIndex = 0
     End Sub
     Private Sub UpdateSTG(ByRef DS As SummaryTableBuilder.DesignSection)
@@ -45,8 +45,8 @@ Partial Public Class FRM_PY_Tables
             If rc.Results.br(iST).y Is Nothing Then Exit Sub
             For j = 0 To rc.Results.br(iST).y.GetUpperBound(0)
                 ResultsGrid.Rows.Add()
-                ResultsGrid.Item(1, j).Value = Math.Round(rc.Results.br(iST).P(j), ModelInfo.GeneralInfo.RoundingDigits)
-                ResultsGrid.Item(0, j).Value = Math.Round(rc.Results.br(iST).y(j), ModelInfo.GeneralInfo.Decimals_delta)
+                ResultsGrid.Item(1, j).Value = Math.Round(rc.Results.br(iST).P(j), CountryLookup.GeneralInfo.RoundingDigits)
+                ResultsGrid.Item(0, j).Value = Math.Round(rc.Results.br(iST).y(j), CountryLookup.GeneralInfo.Decimals_delta)
             Next
         End If
     End Sub

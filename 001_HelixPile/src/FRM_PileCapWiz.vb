@@ -8,7 +8,7 @@ Partial Public Class FRM_PileCapWiz
     ''' <param name="FTindx"> index of the footing being updated</param>
     Public Sub New(ByRef DSindx As Integer, OptAddAsNew As Boolean, ByRef FTindx As Integer)
         InitializeComponent()
-        Dim gi As ProjectInfoHelper.ProjectInfo2 = ModelInfo.GeneralInfo
+        Dim gi As ProjectInfoHelper.ProjectInfo2 = CountryLookup.GeneralInfo
         UpdateUnits(gi)
         RegularRadio.Checked = True
         ShapeCombo.SelectedIndex = 0
@@ -18,14 +18,14 @@ Partial Public Class FRM_PileCapWiz
         UseDsPileCheck.Checked = True
         ShowDialog()
         If GetVals Then
-            Dim DS As SummaryTableBuilder.DesignSection = ModelInfo.DesignSections(DSindx)
+            Dim DS As SummaryTableBuilder.DesignSection = CountryLookup.DesignSections(DSindx)
             LaunchWiz(DS, OptAddAsNew, FTindx)
         End If
     End Sub
 
     Friend Sub New(ByRef DS As SummaryTableBuilder.DesignSection, OptAddAsNew As Boolean, ByRef FTindx As Integer)
         InitializeComponent()
-        Dim gi As ProjectInfoHelper.ProjectInfo2 = ModelInfo.GeneralInfo
+        Dim gi As ProjectInfoHelper.ProjectInfo2 = CountryLookup.GeneralInfo
         UpdateUnits(gi)
         RegularRadio.Checked = True
         ShapeCombo.SelectedIndex = 0
@@ -41,7 +41,7 @@ Partial Public Class FRM_PileCapWiz
 
     Friend Sub New(ByRef DS As SummaryTableBuilder.DesignSection, OptAddAsNew As Boolean, ByRef FTindx As Integer, ByRef w As Double, ByRef d As Double, ByRef Gage1 As Double, ByRef D1 As Double)
         InitializeComponent()
-        Dim gi As ProjectInfoHelper.ProjectInfo2 = ModelInfo.GeneralInfo
+        Dim gi As ProjectInfoHelper.ProjectInfo2 = CountryLookup.GeneralInfo
         UpdateUnits(gi)
         TopRowStartBox.Text = CStr(w)
         TopRowEndBox.Text = CStr(d)
@@ -71,7 +71,7 @@ Partial Public Class FRM_PileCapWiz
         TopRowEndUnitLabel.Text = gi.Panel
         SecondRowUnitLabel.Text = gi.Panel
         ThirdRowUnitLabel.Text = gi.Panel
-        If ModelInfo.GeneralInfo.UnitSystem <> 1 Then
+        If CountryLookup.GeneralInfo.UnitSystem <> 1 Then
             TopRowStartBox.Text = CStr(NumericConstants.GetInt(21))
             TopRowEndBox.Text = CStr(NumericConstants.GetInt(21))
             CapTopBox.Text = CStr(1)
@@ -85,17 +85,17 @@ Partial Public Class FRM_PileCapWiz
     Private Sub UpdatePileSecs()
         'Update choices for pile Sections
         Dim i As Integer
-        If ModelInfo.HelicalAnchors IsNot Nothing Then
-            For i = 0 To ModelInfo.HelicalAnchors.Count - 1
-                HelicalPileCombo.Items.Add(ModelInfo.HelicalAnchors(i).Name)
+        If CountryLookup.HelicalAnchors IsNot Nothing Then
+            For i = 0 To CountryLookup.HelicalAnchors.Count - 1
+                HelicalPileCombo.Items.Add(CountryLookup.HelicalAnchors(i).Name)
             Next
         End If
-        If ModelInfo.NonHelicalSections.Count > 0 Then
-            For i = 0 To ModelInfo.NonHelicalSections.Count - 1
-                RegularPileCombo.Items.Add(ModelInfo.NonHelicalSections(i).Name)
+        If CountryLookup.NonHelicalSections.Count > 0 Then
+            For i = 0 To CountryLookup.NonHelicalSections.Count - 1
+                RegularPileCombo.Items.Add(CountryLookup.NonHelicalSections(i).Name)
             Next
         End If
-        For Each SC In ModelInfo.Project3D.StoneColumnSections
+        For Each SC In CountryLookup.Project3D.StoneColumnSections
             StoneColumnCombo.Items.Add(SC.Name)
         Next
     End Sub

@@ -28,8 +28,8 @@ Public Class FRM_PileCriteria
         EnableTabs(ps)
         If Not ps Is Nothing Then PileListBox.SelectedIndex = 0
 
-        MaxNetHeaderLabel.Text = ModelInfo.GeneralInfo.Fx
-        SlopeHeaderLabel.Text = ModelInfo.GeneralInfo.Fx & " / " & ModelInfo.GeneralInfo.Cx
+        MaxNetHeaderLabel.Text = CountryLookup.GeneralInfo.Fx
+        SlopeHeaderLabel.Text = CountryLookup.GeneralInfo.Fx & " / " & CountryLookup.GeneralInfo.Cx
 
         Me.ShowDialog()
 

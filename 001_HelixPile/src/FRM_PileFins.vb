@@ -12,7 +12,7 @@ Public Class FRM_PileFins
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        UpdateUnits(ModelInfo.Project3D.GeneralInfo)
+        UpdateUnits(CountryLookup.Project3D.GeneralInfo)
         L = PileFinModule.PileFinConfiguration.CloneList(a)
         UpdateFinList(L, FinListBox)
 
@@ -261,12 +261,12 @@ Public Class FRM_PileFins
             If r < 0 Then
                 Dim pi As New SlabReinforcement.SlabPoint
                 pi.X = NumericConstants.GetDouble(8)
-                pi.Z = ModelInfo.Project3D.GeneralInfo.Scale * NumericConstants.GetDouble(17)
+                pi.Z = CountryLookup.Project3D.GeneralInfo.Scale * NumericConstants.GetDouble(17)
                 L.Item(i).ProfilePoints.Add(pi)
             Else
                 Dim nextPoint As New SlabReinforcement.SlabPoint
                 nextPoint = L.Item(i).ProfilePoints.Item(r).Clone
-                nextPoint.Z += (ModelInfo.Project3D.GeneralInfo.Scale * NumericConstants.GetDouble(17))
+                nextPoint.Z += (CountryLookup.Project3D.GeneralInfo.Scale * NumericConstants.GetDouble(17))
                 L.Item(i).ProfilePoints.Add(nextPoint)
             End If
             r = L.Item(i).ProfilePoints.Count - 1

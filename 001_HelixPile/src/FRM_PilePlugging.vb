@@ -8,32 +8,32 @@ Public Class FRM_PilePlugging
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        Dim parentDS = GetMyDSparent(ModelInfo.Project3D.DesignSections, DSnumb)
+        Dim parentDS = GetMyDSparent(CountryLookup.Project3D.DesignSections, DSnumb)
 
 
-        updateFRM(ModelInfo.DesignSections(parentDS).Stages(stage).d)
+        updateFRM(CountryLookup.DesignSections(parentDS).Stages(stage).d)
         Me.ShowDialog()
 
         'GetData
         If Me.GetVals Then
 
-            GetForm(ModelInfo.DesignSections(parentDS).Stages(stage).d)
+            GetForm(CountryLookup.DesignSections(parentDS).Stages(stage).d)
 
             'APPLY to ALL Stages
             If ApplyToAllStagesCheckBox.Checked Then
-                For staNO = 0 To ModelInfo.DesignSections(parentDS).Stages.Count - 1
-                    GetForm(ModelInfo.DesignSections(parentDS).Stages(staNO).d)
+                For staNO = 0 To CountryLookup.DesignSections(parentDS).Stages.Count - 1
+                    GetForm(CountryLookup.DesignSections(parentDS).Stages(staNO).d)
                 Next
-                ResetCalculatedDesignSection(ModelInfo.DesignSections(parentDS), False)
-                ExamineAllLinks(parentDS, ModelInfo.DesignSections)
+                ResetCalculatedDesignSection(CountryLookup.DesignSections(parentDS), False)
+                ExamineAllLinks(parentDS, CountryLookup.DesignSections)
             End If
             'APPLY to All Design Sections
             If ApplyToAllSectionsCheckBox.Checked Then
-                For ip = 0 To ModelInfo.DesignSections.GetUpperBound(0)
-                    For staNO = 0 To ModelInfo.DesignSections(ip).Stages.Count - 1
-                        GetForm(ModelInfo.DesignSections(ip).Stages(staNO).d)
+                For ip = 0 To CountryLookup.DesignSections.GetUpperBound(0)
+                    For staNO = 0 To CountryLookup.DesignSections(ip).Stages.Count - 1
+                        GetForm(CountryLookup.DesignSections(ip).Stages(staNO).d)
                     Next
-                    ResetCalculatedDesignSection(ModelInfo.DesignSections(ip), False)
+                    ResetCalculatedDesignSection(CountryLookup.DesignSections(ip), False)
                 Next
             End If
         End If
@@ -75,7 +75,7 @@ Public Class FRM_PilePlugging
         DepthModeComboBox.SelectedIndex = stage.PlugDepthMode
         UserDepthTextBox.Text = stage.PlugDepthUser
         KFactorTextBox.Text = stage.PlugKfactor
-        DepthUnitLabel.Text = ModelInfo.GeneralInfo.LengthUnit_Short
+        DepthUnitLabel.Text = CountryLookup.GeneralInfo.LengthUnit_Short
 
     End Sub
 

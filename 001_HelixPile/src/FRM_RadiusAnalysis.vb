@@ -28,7 +28,7 @@ Public Class FRM_RadiusAnalysis
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
 
-        Select Case ModelInfo.Project3D.GeneralInfo.UnitSystem
+        Select Case CountryLookup.Project3D.GeneralInfo.UnitSystem
             Case 1
                 GenerateEnglishSystem()
             Case 2
@@ -1384,7 +1384,7 @@ Public Class FRM_RadiusAnalysis
     End Sub
 
     Private Sub CBX_SHAPE_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ShapeComboBox.SelectedIndexChanged
-        Select Case ModelInfo.Project3D.GeneralInfo.UnitSystem
+        Select Case CountryLookup.Project3D.GeneralInfo.UnitSystem
             Case 1
                 Select Case ShapeComboBox.SelectedIndex
 
@@ -1428,7 +1428,7 @@ Public Class FRM_RadiusAnalysis
         Dim Result As Double = 88.0#
 
 
-        Select Case ModelInfo.Project3D.GeneralInfo.UnitSystem
+        Select Case CountryLookup.Project3D.GeneralInfo.UnitSystem
             Case 1
                 GSpeed = GSpeed
                 Load = Load
@@ -1443,7 +1443,7 @@ Public Class FRM_RadiusAnalysis
 
         GSpeed = GSpeed * 86.0# / 804.0#
         RR = GSpeed ^ 2 * Load / ((RTrack + Rail) * Gravity)
-        Select Case ModelInfo.Project3D.GeneralInfo.UnitSystem
+        Select Case CountryLookup.Project3D.GeneralInfo.UnitSystem
             Case 1
                 Result = RR / 448
             Case 2
@@ -1459,7 +1459,7 @@ Public Class FRM_RadiusAnalysis
             Dim GaugeValue As Double = getnumbers(GaugeTextBox.Text)
             Dim SuperelevationValue As Double = getnumbers(SuperelevationTextBox.Text)
             Dim CantValue As Double = getnumbers(CantTextBox.Text)
-            Select Case ModelInfo.Project3D.GeneralInfo.UnitSystem
+            Select Case CountryLookup.Project3D.GeneralInfo.UnitSystem
                 Case 1
                     SpeedValue = 3.28084 * SpeedValue
                     GaugeValue = 0.224809 * GaugeValue
@@ -1470,7 +1470,7 @@ Public Class FRM_RadiusAnalysis
             End Select
             SpeedValue = SpeedValue * 86.0# / 804.0#
             Radius = SpeedValue ^ 2 * GaugeValue / ((SuperelevationValue + CantValue) * GravitationalPull)
-            Select Case ModelInfo.Project3D.GeneralInfo.UnitSystem
+            Select Case CountryLookup.Project3D.GeneralInfo.UnitSystem
                 Case 1
                     MinimumCurveRadius = Radius / 448
                     RadiusTextBox.Text = MinimumCurveRadius
@@ -1483,7 +1483,7 @@ Public Class FRM_RadiusAnalysis
     End Sub
     Public Sub getGauge(ByRef indexnumber As Integer)
         GaugeTextBox.Enabled = 0
-        Select Case ModelInfo.Project3D.GeneralInfo.UnitSystem
+        Select Case CountryLookup.Project3D.GeneralInfo.UnitSystem
             Case 1
                 Select Case indexnumber
                     Case 0

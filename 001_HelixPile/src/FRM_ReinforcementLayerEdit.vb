@@ -23,7 +23,7 @@ Public Class FRM_ReinforcementLayerEdit
         AddHandler PlacementMiddleToggle.Click, AddressOf TOG_R_Always_Click
         InitFormLocale()
         editLayer = RL
-        SlabDesign.UploadARebarCBX(RebarCombo, ModelInfo.Rebars(), ModelInfo.DesignSections(0).SizeStandard, 0)
+        SlabDesign.UploadARebarCBX(RebarCombo, CountryLookup.Rebars(), CountryLookup.DesignSections(0).SizeStandard, 0)
         UpdateFrm(editLayer)
         Me.ShowDialog()
         If GetVals Then
@@ -88,7 +88,7 @@ Public Class FRM_ReinforcementLayerEdit
 
     Private Sub GetFrm(ByRef layer As SectionModule.ReinforcementLayer)
         Try
-            layer.Bar = SlabDesign.RebarFrom(ModelInfo.Rebars(), RebarCombo.Text)
+            layer.Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), RebarCombo.Text)
         Catch ex As Exception
 
         End Try

@@ -6,8 +6,8 @@ Public Class FRM_ReinforcementSetList
 
     Friend Sub New(ByRef RSV As List(Of SectionModule.RebarGroup))
         InitializeComponent()
-        Dim SizeStandard As Integer = ModelInfo.DesignSections(0).SizeStandard
-        SlabDesign.UploadARebarCBX(RebarColumn, ModelInfo.Rebars, SizeStandard, 0)
+        Dim SizeStandard As Integer = CountryLookup.DesignSections(0).SizeStandard
+        SlabDesign.UploadARebarCBX(RebarColumn, CountryLookup.Rebars, SizeStandard, 0)
         For Each R As SectionModule.RebarGroup In RSV
             L.Add(R.clone)
         Next R
@@ -55,7 +55,7 @@ Public Class FRM_ReinforcementSetList
             Select Case e.ColumnIndex
                 Case 0 : ' "Rebar"
                     Dim R As New SlabDesign.Rebar
-                    R = SlabDesign.RebarFrom(ModelInfo.Rebars(), CStr(e.FormattedValue))
+                    R = SlabDesign.RebarFrom(CountryLookup.Rebars(), CStr(e.FormattedValue))
                     L(IR).Bar = New SlabDesign.Rebar With {.SteelArea = R.SteelArea, .IsTension = R.IsTension, .Name = R.Name, .Standard = R.Standard, .Diameter = R.Diameter}
                 Case 1 : ' "C", 
                     L(IR).CentreCoord = CDbl(e.FormattedValue)
@@ -78,7 +78,7 @@ Public Class FRM_ReinforcementSetList
 
     Private Sub BTN_SET_NEW_Click(sender As Object, e As EventArgs) Handles SetNewButton.Click
         Dim RS As New SectionModule.RebarGroup
-        RS.Bar = ModelInfo.Rebars(0)
+        RS.Bar = CountryLookup.Rebars(0)
         If L.Count > 0 Then
             RS = L(L.Count - 1).clone
         End If

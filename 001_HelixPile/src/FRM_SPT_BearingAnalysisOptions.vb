@@ -13,7 +13,7 @@ Public Class FRM_SPT_BearingAnalysisOptions
 
         If GetValues Then
             GetFrm(SptAnalysis.Analysis)
-            Dim DesignSections As DesignSection() = ModelInfo.DesignSections
+            Dim DesignSections As DesignSection() = CountryLookup.DesignSections
             ResetALLDesignSections(DesignSections)
         End If
 
@@ -27,7 +27,7 @@ Public Class FRM_SPT_BearingAnalysisOptions
         SecondaryValueBox.Text = options.ParameterA(16)
         FirstNoteValueBox.Text = options.ParameterA(2)
         HeadingValueBox.Text = options.UnitFactor
-        UnitLabel.Text = ModelInfo.GeneralInfo.LengthUnit
+        UnitLabel.Text = CountryLookup.GeneralInfo.LengthUnit
         SandsValueBox.Text = options.Qmax(1)
         SiltsValueBox.Text = options.Qmax(3)
         ClaysValueBox.Text = options.Qmax(0)
@@ -40,12 +40,12 @@ Public Class FRM_SPT_BearingAnalysisOptions
         IgmCheckBox.Checked = options.CapQmaxFlag(15)
         RockCheckBox.Checked = options.CapQmaxFlag(16)
         GravelCheckBox.Checked = options.CapQmaxFlag(2)
-        SandsLabel.Text = ModelInfo.GeneralInfo.LengthUnit
-        GravelLabel.Text = ModelInfo.GeneralInfo.LengthUnit
-        SiltsLabel.Text = ModelInfo.GeneralInfo.LengthUnit
-        ClaysLabel.Text = ModelInfo.GeneralInfo.LengthUnit
-        IgmLabel.Text = ModelInfo.GeneralInfo.LengthUnit
-        RockLabel.Text = ModelInfo.GeneralInfo.LengthUnit
+        SandsLabel.Text = CountryLookup.GeneralInfo.LengthUnit
+        GravelLabel.Text = CountryLookup.GeneralInfo.LengthUnit
+        SiltsLabel.Text = CountryLookup.GeneralInfo.LengthUnit
+        ClaysLabel.Text = CountryLookup.GeneralInfo.LengthUnit
+        IgmLabel.Text = CountryLookup.GeneralInfo.LengthUnit
+        RockLabel.Text = CountryLookup.GeneralInfo.LengthUnit
     End Sub
 
     Private Sub BTNOk_Click(sender As Object, e As EventArgs) Handles OkButton.Click
@@ -83,11 +83,11 @@ Public Class FRM_SPT_BearingAnalysisOptions
         Dim Qmax_Soil_1 As Double = 98
         Dim Qmax_Soil_3 As Double = 137
 
-        If ModelInfo.GeneralInfo.UnitSystem > 0 Then
-            Qmax_Soil_1 *= LengthUnit(1).Factor / LengthUnit(ModelInfo.GeneralInfo.UnitSystem).Factor
-            Qmax_Soil_3 *= LengthUnit(1).Factor / LengthUnit(ModelInfo.GeneralInfo.UnitSystem).Factor
-            Qmax_Soil_1 = Math.Round(Qmax_Soil_1, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
-            Qmax_Soil_3 = Math.Round(Qmax_Soil_3, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+        If CountryLookup.GeneralInfo.UnitSystem > 0 Then
+            Qmax_Soil_1 *= LengthUnit(1).Factor / LengthUnit(CountryLookup.GeneralInfo.UnitSystem).Factor
+            Qmax_Soil_3 *= LengthUnit(1).Factor / LengthUnit(CountryLookup.GeneralInfo.UnitSystem).Factor
+            Qmax_Soil_1 = Math.Round(Qmax_Soil_1, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+            Qmax_Soil_3 = Math.Round(Qmax_Soil_3, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
         End If
         SandsCheckBox.Checked = False
         SiltsCheckBox.Checked = False
@@ -108,11 +108,11 @@ Public Class FRM_SPT_BearingAnalysisOptions
         Dim Qmax_Soil_1 As Double = 198
         Dim Qmax_Soil_3 As Double = 137
 
-        If ModelInfo.GeneralInfo.UnitSystem > 0 Then
-            Qmax_Soil_1 *= LengthUnit(1).Factor / LengthUnit(ModelInfo.GeneralInfo.UnitSystem).Factor
-            Qmax_Soil_3 *= LengthUnit(1).Factor / LengthUnit(ModelInfo.GeneralInfo.UnitSystem).Factor
-            Qmax_Soil_1 = Math.Round(Qmax_Soil_1, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
-            Qmax_Soil_3 = Math.Round(Qmax_Soil_3, ModelInfo.Project3D.GeneralInfo.RoundingDigits)
+        If CountryLookup.GeneralInfo.UnitSystem > 0 Then
+            Qmax_Soil_1 *= LengthUnit(1).Factor / LengthUnit(CountryLookup.GeneralInfo.UnitSystem).Factor
+            Qmax_Soil_3 *= LengthUnit(1).Factor / LengthUnit(CountryLookup.GeneralInfo.UnitSystem).Factor
+            Qmax_Soil_1 = Math.Round(Qmax_Soil_1, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
+            Qmax_Soil_3 = Math.Round(Qmax_Soil_3, CountryLookup.Project3D.GeneralInfo.RoundingDigits)
         End If
         SandsCheckBox.Checked = False
         SiltsCheckBox.Checked = False

@@ -20,7 +20,7 @@ Public Class FRM_SegmentalJoint
             If JointList.Items.Count > 0 Then JointList.SelectedIndex = 0
         End If
 
-        UpdateMyUnits(ModelInfo.Project3D.GeneralInfo)
+        UpdateMyUnits(CountryLookup.Project3D.GeneralInfo)
         PropertiesGroup.Visible = True
         ShowDialog()
         If GetVals Then

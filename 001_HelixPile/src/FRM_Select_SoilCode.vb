@@ -1,4 +1,4 @@
-Imports HelixPile.ModelInfo
+Imports HelixPile.CountryLookup
 Imports HelixPile.funcs
 
 Public Class FRM_Select_SoilCode

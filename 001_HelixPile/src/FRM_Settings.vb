@@ -25,19 +25,19 @@ Public Class FRM_Settings
 		' Add any initialization after the InitializeComponent() call.
 		IsFirstTime = IsFirstTimeB
 
-		SizeStandard = ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).SizeStandard
+		SizeStandard = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).SizeStandard
 
-		Nomen = ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).SteelCodeIndex
+		Nomen = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).SteelCodeIndex
 
-		Frame = ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).ConcCodeIndex
+		Frame = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ConcCodeIndex
 
-		Frm1 = ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).MySupportConcCodeALL
+		Frm1 = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).MySupportConcCodeALL
 
-		Frm1Stat = ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).MySupportConcCodeULT
+		Frm1Stat = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).MySupportConcCodeULT
 
-		Frm2 = ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).MySupportSteelCodeALL
+		Frm2 = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).MySupportSteelCodeALL
 
-		Frm2Stat = ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).MySupportSteelCodeULT
+		Frm2Stat = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).MySupportSteelCodeULT
 
 		If AppState.OptionIndex = NumericConstants.GetInt(0) Then
 			FontFamilyTextBox.LabelText = StringResources.Decode("", 58816)
@@ -66,7 +66,7 @@ Public Class FRM_Settings
 
 			SelectFontsButton.Text = StringResources.Decode("", 59095)
 		End If
-		UpdateMyForm(Me, ModelInfo.Project3D.GeneralInfo, SizeStandard)
+		UpdateMyForm(Me, CountryLookup.Project3D.GeneralInfo, SizeStandard)
 		Try
 			CurFont = AppState.CommonFont
 		Catch uuux As Exception
@@ -162,8 +162,8 @@ Public Class FRM_Settings
 		ConcreteTypeCombo.SelectedIndex = index
 		index = NumericConstants.GetInt(1)
 		Try
-			leftType = ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).StackDiagramsTypeL
-			rightType = ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).StackDiagramsTypeR
+			leftType = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).StackDiagramsTypeL
+			rightType = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).StackDiagramsTypeR
 		Catch ex As Exception
 		End Try
 		If leftType = -1 And rightType = NumericConstants.GetInt(0) Then
@@ -185,9 +185,9 @@ Public Class FRM_Settings
 		If EngineerTextBox.Text = "" Then
 			EngineerTextBox.Text = StringResources.Decode("", 59179)
 		End If
-		ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company = CompanyTextBox.Text
-		ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).ProjectInfo.Company = ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company
-		ModelInfo.Project3D.GeneralInfo.Company = ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company
+		CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company = CompanyTextBox.Text
+		CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ProjectInfo.Company = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company
+		CountryLookup.Project3D.GeneralInfo.Company = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company
 		AppState.EngineerName = EngineerTextBox.Text
 		AppState.UseAsDefault = NumericConstants.GetInt(0) <> 0
 		AppState.OptionIndex = OptionsListBox.SelectedIndex
@@ -203,8 +203,8 @@ Public Class FRM_Settings
 		If EngineerTextBox.Text = "" Then
 			EngineerTextBox.Text = StringResources.Decode("", 62032)
 		End If
-		ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company = CompanyTextBox.Text
-		AppState.CompanyName = ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company
+		CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company = CompanyTextBox.Text
+		AppState.CompanyName = CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company
 		AppState.EngineerName = EngineerTextBox.Text
 		AppState.OptionIndex = OptionsListBox.SelectedIndex
 		If UnitRadioZero.Checked Then
@@ -225,7 +225,7 @@ Public Class FRM_Settings
 		If UnitRadioSeventeen.Checked Then
 			unitIndex = NumericConstants.GetInt(17)
 		End If
-		content = content & ModelInfo.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company & StringResources.Decode("", 59496)
+		content = content & CountryLookup.Project3D.DesignSections(AppState.ActiveSectionIndex).ReportInfo.Company & StringResources.Decode("", 59496)
 		content = content & AppState.EngineerName & StringResources.Decode("", 59496)
 		content = content & CStr(AppState.OptionIndex) & StringResources.Decode("", 59496)
 		content = content & CStr(unitIndex) & StringResources.Decode("", 59496)
@@ -292,7 +292,7 @@ Public Class FRM_Settings
 			CompanyTextBox.Text = AppState.CompanyName
 			EngineerTextBox.Text = AppState.EngineerName
 			OptionsListBox.SelectedIndex = CInt(value)
-			UpdateMyForm(Me, ModelInfo.Project3D.GeneralInfo, SizeStandard)
+			UpdateMyForm(Me, CountryLookup.Project3D.GeneralInfo, SizeStandard)
 		End Try
 		SaveOnExitCheck.Checked = AppState.OpenWelcomeOnStartup
 	End Sub
@@ -305,10 +305,10 @@ Public Class FRM_Settings
 		If EngineerTextBox.Text = "" Then
 			EngineerTextBox.Text = StringResources.Decode("", 59094)
 		End If
-		ModelInfo.Project3D.GeneralInfo.Engineer = EngineerTextBox.Text
-		For sectionIndex As Integer = NumericConstants.GetInt(1) To ModelInfo.Project3D.DesignSections.GetUpperBound(NumericConstants.GetInt(1)) Step NumericConstants.GetInt(0)
-			ModelInfo.Project3D.DesignSections(sectionIndex).ReportInfo.Engineer = EngineerTextBox.Text
-			ModelInfo.Project3D.DesignSections(sectionIndex).ProjectInfo.Engineer = EngineerTextBox.Text
+		CountryLookup.Project3D.GeneralInfo.Engineer = EngineerTextBox.Text
+		For sectionIndex As Integer = NumericConstants.GetInt(1) To CountryLookup.Project3D.DesignSections.GetUpperBound(NumericConstants.GetInt(1)) Step NumericConstants.GetInt(0)
+			CountryLookup.Project3D.DesignSections(sectionIndex).ReportInfo.Engineer = EngineerTextBox.Text
+			CountryLookup.Project3D.DesignSections(sectionIndex).ProjectInfo.Engineer = EngineerTextBox.Text
 		Next
 	End Sub
 

@@ -24,8 +24,8 @@ Public Class FRM_SlabStrip
                              ByRef b As StripModel.StripSegment,
                              ByRef c As DataGridView)
         c.Item(0, a).Value = PlacementColumn.Items(b.PlacementType)
-        c.Item(1, a).Value = b.GetReinfDescribeTop(ModelInfo.Project3D.GeneralInfo)
-        c.Item(2, a).Value = b.GetReinfDescribebot(ModelInfo.Project3D.GeneralInfo)
+        c.Item(1, a).Value = b.GetReinfDescribeTop(CountryLookup.Project3D.GeneralInfo)
+        c.Item(2, a).Value = b.GetReinfDescribebot(CountryLookup.Project3D.GeneralInfo)
         c.Item(3, a).Value = b.Length1
         c.Item(4, a).Value = b.Length2
     End Sub

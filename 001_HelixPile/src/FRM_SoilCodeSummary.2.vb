@@ -43,7 +43,7 @@ Partial Public Class FRM_SoilCodeSummary
       End Try
 
       Try
-         Update_DGR_UserDSnew(DesignSectionGrid, ModelInfo.DesignSections(), _rows, True)
+         Update_DGR_UserDSnew(DesignSectionGrid, CountryLookup.DesignSections(), _rows, True)
       Catch ex As Exception
 
       End Try
@@ -60,7 +60,7 @@ Partial Public Class FRM_SoilCodeSummary
          For i = 0 To CaseGrid.Rows.Count - 1
             sectionIndex = _depthIndices(i)
             If _caseIndexMap(i) < 0 Then
-               stageCount = ModelInfo.Project3D.DesignSections(sectionIndex).GetNumberOfStages()
+               stageCount = CountryLookup.Project3D.DesignSections(sectionIndex).GetNumberOfStages()
                If _codeIndexes(i) >= 0 Then
                   For stage = 0 To stageCount
                      sections(sectionIndex).Stages(stage).SoilCode_Use = True
@@ -355,7 +355,7 @@ Partial Public Class FRM_SoilCodeSummary
          Dim codeIndex As Integer
 
          'SECTIONS
-         lastSection = ModelInfo.DesignSections().GetUpperBound(0)
+         lastSection = CountryLookup.DesignSections().GetUpperBound(0)
 
          For i = 0 To lastSection
             For codeIndex = 0 To _selectionMatrix.GetUpperBound(1)
@@ -397,7 +397,7 @@ Partial Public Class FRM_SoilCodeSummary
    Private Sub GetUserCodeUsageGrid()
 
       Dim uservalue As String
-      Dim lastSection As Integer = ModelInfo.DesignSections().GetUpperBound(0)
+      Dim lastSection As Integer = CountryLookup.DesignSections().GetUpperBound(0)
          Dim lastCode As Integer = _rows.Count - 1
          ReDim Preserve _selectionMatrix(lastSection, lastCode)
 

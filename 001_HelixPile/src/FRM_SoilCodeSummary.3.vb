@@ -49,7 +49,7 @@ Partial Public Class FRM_SoilCodeSummary
         End Try
 
         If BinaryResources.GetInt(0) <> 0 Then
-            selrow = ModelInfo.DesignSections.GetUpperBound(BinaryResources.GetInt(1))
+            selrow = CountryLookup.DesignSections.GetUpperBound(BinaryResources.GetInt(1))
             Dim dss As String, ds(selrow) As Integer
             For i = BinaryResources.GetInt(1) To selrow
                 dss = DesignSectionGrid(BinaryResources.GetInt(0), i).Value.ToString
@@ -109,7 +109,7 @@ Partial Public Class FRM_SoilCodeSummary
 
         End Try
         Try
-            Update_DGR_UserDSnew(DesignSectionGrid, ModelInfo.DesignSections, _rows, BinaryResources.GetInt(0) <> 0)
+            Update_DGR_UserDSnew(DesignSectionGrid, CountryLookup.DesignSections, _rows, BinaryResources.GetInt(0) <> 0)
         Catch ex As Exception
 
         End Try
@@ -142,7 +142,7 @@ NextSection:
             e.Cancel = BinaryResources.GetInt(0) <> 0
         End Try
         Try
-            Update_DGR_UserDSnew(DesignSectionGrid, ModelInfo.DesignSections, _rows, BinaryResources.GetInt(0) <> 0)
+            Update_DGR_UserDSnew(DesignSectionGrid, CountryLookup.DesignSections, _rows, BinaryResources.GetInt(0) <> 0)
         Catch ex As Exception
         End Try
     End Sub
@@ -185,7 +185,7 @@ NextSection:
             i = _selectionMatrix.GetUpperBound(BinaryResources.GetInt(1))
             Dim selcode = _rows.Count - BinaryResources.GetInt(0)
             ReDim Preserve _selectionMatrix(i, selcode)
-            Update_DGR_UserDSnew(DesignSectionGrid, ModelInfo.DesignSections, _rows, BinaryResources.GetInt(0) <> 0)
+            Update_DGR_UserDSnew(DesignSectionGrid, CountryLookup.DesignSections, _rows, BinaryResources.GetInt(0) <> 0)
         Catch ex As Exception
 
         End Try
@@ -219,7 +219,7 @@ NextSection:
             i = _selectionMatrix.GetUpperBound(BinaryResources.GetInt(1))
             Dim selcode = _rows.Count - BinaryResources.GetInt(0)
             ReDim Preserve _selectionMatrix(i, selcode)
-            Update_DGR_UserDSnew(DesignSectionGrid, ModelInfo.DesignSections, _rows, BinaryResources.GetInt(0) <> 0)
+            Update_DGR_UserDSnew(DesignSectionGrid, CountryLookup.DesignSections, _rows, BinaryResources.GetInt(0) <> 0)
         Catch ex As Exception
 
         End Try

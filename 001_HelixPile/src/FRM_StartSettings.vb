@@ -59,7 +59,7 @@ Public Class FRM_StartSettings
         If CountryButton24.Pressed = True Then
             CountryCase = NumericConstants.GetInt(24)
         End If
-        SummaryTableBuilder.GetFirstCountrySettings(CountryCase, optModifyUnits, ModelInfo.Project3D)
+        SummaryTableBuilder.GetFirstCountrySettings(CountryCase, optModifyUnits, CountryLookup.Project3D)
     End Sub
 
 End Class

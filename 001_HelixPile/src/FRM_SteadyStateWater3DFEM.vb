@@ -19,14 +19,14 @@ Public Class FRM_SteadyStateWater3DFEM
 
         SingleStageCombo.SelectedIndex = MyStageIndex
         FromStageCombo.SelectedIndex = NumericConstants.GetInt(1)
-        ToStageCombo.SelectedIndex = ModelInfo.Project3D.MaxNumberOfStages()
+        ToStageCombo.SelectedIndex = CountryLookup.Project3D.MaxNumberOfStages()
 
     End Sub
 
     Public Sub UpdateStageListComboBox(ByRef CBX As ComboBox)
         CBX.Items.Clear()
 
-        For S = NumericConstants.GetInt(1) To ModelInfo.Project3D.MaxNumberOfStages() Step NumericConstants.GetInt(0)
+        For S = NumericConstants.GetInt(1) To CountryLookup.Project3D.MaxNumberOfStages() Step NumericConstants.GetInt(0)
             Dim stagename As String = ""
             If stagename = "" Then stagename = S & ". Aşama"
             CBX.Items.Add(stagename)

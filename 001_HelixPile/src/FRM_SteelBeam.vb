@@ -12,19 +12,19 @@ Partial Public Class FRM_SteelBeam
         AddHandler LoadTemplateButton.Click, AddressOf tplLoad_Click
 
         StrutProperties = S
-        UpdateMyUnits(ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).d)
+        UpdateMyUnits(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d)
 
         'read steel beam sections
-        SteelBeamXml.UpdateBeamListFromDataBase(BeamSectionComboBox, ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).SizeStandard, UnitConversions.IsDesignMode, False, True, UnitConversions.ReadCanadianSteelMemberDatabase)
+        SteelBeamXml.UpdateBeamListFromDataBase(BeamSectionComboBox, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).SizeStandard, UnitConversions.IsDesignMode, False, True, UnitConversions.ReadCanadianSteelMemberDatabase)
 
         For i = 0 To BeamSectionComboBox.Items.Count - 1
             DoubleBeamSectionComboBox.Items.Add(BeamSectionComboBox.Items(i).ToString)
         Next
 
-        SteelBeamXml.UpdatePipeListFromDB("T", PipeSectionComboBox, ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).SizeStandard)
+        SteelBeamXml.UpdatePipeListFromDB("T", PipeSectionComboBox, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).SizeStandard)
 
         UpdateEUdesignations(UnitConversions.ShowGridAxes)
-        SteelBeamXml.UpdateHSSsecitonListFromDB(HssSectionComboBox, ModelInfo.Project3D.GeneralInfo.UnitSystem, ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).SizeStandard)
+        SteelBeamXml.UpdateHSSsecitonListFromDB(HssSectionComboBox, CountryLookup.Project3D.GeneralInfo.UnitSystem, CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).SizeStandard)
         UpdateStrutForm(StrutProperties)
         OrientationGroupBox.Enabled = EnableIsFlatB
 
@@ -92,7 +92,7 @@ Partial Public Class FRM_SteelBeam
 
         S.D = CDbl(OuterDiameterTextBox.Text)
         S.E = CDbl(ModulusTextBox.Text)
-        If S.E = 0 Then S.E = ModelInfo.Steel(0).E
+        If S.E = 0 Then S.E = CountryLookup.Steel(0).E
         S.Fy = CDbl(YieldStressTextBox.Text)
         S.Ixx = CDbl(IxxTextBox.Text)
         S.Iyy = CDbl(IyyTextBox.Text)
@@ -327,8 +327,8 @@ Partial Public Class FRM_SteelBeam
             If rslt = MsgBoxResult.Ok Then
                 Reset = True
                 UnitConversions.IsCalculated = False
-                For i As Integer = 0 To ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - 1
-                    ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).Stages(i).IsCalculated = False
+                For i As Integer = 0 To CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages.Count - 1
+                    CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).Stages(i).IsCalculated = False
                 Next
             End If
         Else
@@ -609,7 +609,7 @@ Partial Public Class FRM_SteelBeam
         Dim Flat As Boolean
         Dim iType As Int32
         Dim SectionModify As Boolean = True
-        If SteelBeamXml.GetSteelBeamFromDataBaseNew(DescriptionText, ExistingSection, UnitConversions.IsDesignMode, ModelInfo.Project3D.GeneralInfo.UnitSystem, SectionModify) Then
+        If SteelBeamXml.GetSteelBeamFromDataBaseNew(DescriptionText, ExistingSection, UnitConversions.IsDesignMode, CountryLookup.Project3D.GeneralInfo.UnitSystem, SectionModify) Then
 
             ''start editing Section
             If (IsDoubleBeam = True) Then
@@ -643,20 +643,20 @@ Partial Public Class FRM_SteelBeam
         StrutProperties.D = D1
         StrutProperties.tP = T1
         StrutProperties.tw = T1
-        StrutProperties.Ixx = StrutFunctions.PipeI(D1, T1, ModelInfo.Project3D.GeneralInfo.ah)
+        StrutProperties.Ixx = StrutFunctions.PipeI(D1, T1, CountryLookup.Project3D.GeneralInfo.ah)
         StrutProperties.Iyy = StrutProperties.Ixx
-        StrutProperties.Sxx = StrutFunctions.PipeSxx(D1, T1, ModelInfo.Project3D.GeneralInfo.ah)
+        StrutProperties.Sxx = StrutFunctions.PipeSxx(D1, T1, CountryLookup.Project3D.GeneralInfo.ah)
         StrutProperties.Syy = StrutProperties.Sxx
-        StrutProperties.A = StrutFunctions.PipeA(D1, T1, ModelInfo.Project3D.GeneralInfo.ah)
+        StrutProperties.A = StrutFunctions.PipeA(D1, T1, CountryLookup.Project3D.GeneralInfo.ah)
         StrutProperties.rX = Math.Round(StrutFunctions.Radius_Gyration(StrutProperties.Ixx, StrutProperties.A), 2)
         StrutProperties.rY = Math.Round(StrutFunctions.Radius_Gyration(StrutProperties.Iyy, StrutProperties.A), 2)
-        StrutProperties.Zxx = StrutFunctions.PipeZ(D1, T1, ModelInfo.Project3D.GeneralInfo.ah)
-        StrutProperties.Zyy = StrutFunctions.PipeZ(D1, T1, ModelInfo.Project3D.GeneralInfo.ah)
-        StrutProperties.J = StrutFunctions.PipeJ(D1, T1, ModelInfo.Project3D.GeneralInfo.ah)
+        StrutProperties.Zxx = StrutFunctions.PipeZ(D1, T1, CountryLookup.Project3D.GeneralInfo.ah)
+        StrutProperties.Zyy = StrutFunctions.PipeZ(D1, T1, CountryLookup.Project3D.GeneralInfo.ah)
+        StrutProperties.J = StrutFunctions.PipeJ(D1, T1, CountryLookup.Project3D.GeneralInfo.ah)
         StrutProperties.Cw = 0
         StrutProperties.W = StrutProperties.A / cm2 * cm3
         Dim Unittype As Int32
-        Unittype = ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem
+        Unittype = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem
         If Unittype >= 2 Then
             StrutProperties.W *= (0 / UnitConversions.MaterialTable(Unittype - 1).Weight)
             StrutProperties.W = Math.Round(StrutProperties.W, UnitConversions.MaterialTable(Unittype - 1).t)
@@ -699,10 +699,10 @@ Partial Public Class FRM_SteelBeam
             End Try
 
 
-            AreaTextBox.Text = CStr(StrutFunctions.PipeA(D1, T1, ModelInfo.Project3D.GeneralInfo.ah))
-            IxxTextBox.Text = CStr(StrutFunctions.PipeI(D1, T1, ModelInfo.Project3D.GeneralInfo.ah))
-            IyyTextBox.Text = CStr(StrutFunctions.PipeI(D1, T1, ModelInfo.Project3D.GeneralInfo.ah))
-            SxxTextBox.Text = CStr(StrutFunctions.PipeSxx(D1, T1, ModelInfo.Project3D.GeneralInfo.ah))
+            AreaTextBox.Text = CStr(StrutFunctions.PipeA(D1, T1, CountryLookup.Project3D.GeneralInfo.ah))
+            IxxTextBox.Text = CStr(StrutFunctions.PipeI(D1, T1, CountryLookup.Project3D.GeneralInfo.ah))
+            IyyTextBox.Text = CStr(StrutFunctions.PipeI(D1, T1, CountryLookup.Project3D.GeneralInfo.ah))
+            SxxTextBox.Text = CStr(StrutFunctions.PipeSxx(D1, T1, CountryLookup.Project3D.GeneralInfo.ah))
             SyyTextBox.Text = SxxTextBox.Text
 
         End If
@@ -773,7 +773,7 @@ Partial Public Class FRM_SteelBeam
                 HssSection.Fy = StrutProperties.Fy
 
                 ''Find the selectet cross section
-                If SteelBeamXml.HSS_Beam_FromDataBase(Table, HssSection, ModelInfo.DesignSections(0).SizeStandard, ModelInfo.Project3D.GeneralInfo.UnitSystem) = True Then
+                If SteelBeamXml.HSS_Beam_FromDataBase(Table, HssSection, CountryLookup.DesignSections(0).SizeStandard, CountryLookup.Project3D.GeneralInfo.UnitSystem) = True Then
                     StrutProperties = HssSection
 
                     StrutProperties.Section = Table
@@ -804,7 +804,7 @@ Partial Public Class FRM_SteelBeam
                 NewStrut.Fy = StrutProperties.Fy
 
 
-                If SteelBeamXml.HSS_Beam_FromDataBase(Text, NewStrut, ModelInfo.DesignSections(0).SizeStandard, ModelInfo.Project3D.GeneralInfo.UnitSystem) = True Then
+                If SteelBeamXml.HSS_Beam_FromDataBase(Text, NewStrut, CountryLookup.DesignSections(0).SizeStandard, CountryLookup.Project3D.GeneralInfo.UnitSystem) = True Then
                     UpdateStrutForm(NewStrut)
 
                     StrutProperties = NewStrut
@@ -955,12 +955,12 @@ Partial Public Class FRM_SteelBeam
             StrutProperties.Section = DescriptionText
             StrutProperties.DES = DescriptionText
 
-            If ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem = 0 Then
+            If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem = 0 Then
                 Width /= (inch)
                 Slash /= (inch)
             Else
-                Width = Width / cm * UnitConversions.MaterialTable(1).Dx / UnitConversions.MaterialTable(ModelInfo.GeneralInfo.UnitSystem - 1).Dx
-                Slash = Slash / cm * UnitConversions.MaterialTable(1).Dx / UnitConversions.MaterialTable(ModelInfo.GeneralInfo.UnitSystem - 1).Dx
+                Width = Width / cm * UnitConversions.MaterialTable(1).Dx / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).Dx
+                Slash = Slash / cm * UnitConversions.MaterialTable(1).Dx / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).Dx
             End If
 
         ElseIf StrComp(Value, "HS", vbTextCompare) = 0 Then
@@ -990,9 +990,9 @@ Partial Public Class FRM_SteelBeam
             StrutProperties.Section = DescriptionText
             StrutProperties.DES = DescriptionText
 
-            If ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem > 0 Then
-                Width = Width * UnitConversions.MaterialTable(0).Dx / UnitConversions.MaterialTable(ModelInfo.GeneralInfo.UnitSystem - 1).Dx
-                Slash = Slash * UnitConversions.MaterialTable(0).Dx / UnitConversions.MaterialTable(ModelInfo.GeneralInfo.UnitSystem - 1).Dx
+            If CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem > 0 Then
+                Width = Width * UnitConversions.MaterialTable(0).Dx / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).Dx
+                Slash = Slash * UnitConversions.MaterialTable(0).Dx / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).Dx
             End If
 
 
@@ -1006,29 +1006,29 @@ Partial Public Class FRM_SteelBeam
         StrutProperties.D = Width
         StrutProperties.tP = Slash
         StrutProperties.tw = Slash
-        StrutProperties.Ixx = StrutFunctions.PipeI(Width, Slash, ModelInfo.Project3D.GeneralInfo.af)
+        StrutProperties.Ixx = StrutFunctions.PipeI(Width, Slash, CountryLookup.Project3D.GeneralInfo.af)
         StrutProperties.Iyy = StrutProperties.Ixx
-        StrutProperties.Sxx = StrutFunctions.PipeSxx(Width, Slash, ModelInfo.Project3D.GeneralInfo.ag)
+        StrutProperties.Sxx = StrutFunctions.PipeSxx(Width, Slash, CountryLookup.Project3D.GeneralInfo.ag)
         StrutProperties.Syy = StrutProperties.Sxx
-        StrutProperties.A = StrutFunctions.PipeA(Width, Slash, ModelInfo.Project3D.GeneralInfo.ae)
-        StrutProperties.rX = Math.Round(StrutFunctions.Radius_Gyration(StrutProperties.Ixx, StrutProperties.A), ModelInfo.Project3D.GeneralInfo.ah)
-        StrutProperties.rY = Math.Round(StrutFunctions.Radius_Gyration(StrutProperties.Iyy, StrutProperties.A), ModelInfo.Project3D.GeneralInfo.ah)
-        StrutProperties.Zxx = StrutFunctions.PipeZ(Width, Slash, ModelInfo.Project3D.GeneralInfo.ag)
-        StrutProperties.Zyy = StrutFunctions.PipeZ(Width, Slash, ModelInfo.Project3D.GeneralInfo.ag)
-        StrutProperties.J = StrutFunctions.PipeJ(Width, Slash, ModelInfo.Project3D.GeneralInfo.af)
+        StrutProperties.A = StrutFunctions.PipeA(Width, Slash, CountryLookup.Project3D.GeneralInfo.ae)
+        StrutProperties.rX = Math.Round(StrutFunctions.Radius_Gyration(StrutProperties.Ixx, StrutProperties.A), CountryLookup.Project3D.GeneralInfo.ah)
+        StrutProperties.rY = Math.Round(StrutFunctions.Radius_Gyration(StrutProperties.Iyy, StrutProperties.A), CountryLookup.Project3D.GeneralInfo.ah)
+        StrutProperties.Zxx = StrutFunctions.PipeZ(Width, Slash, CountryLookup.Project3D.GeneralInfo.ag)
+        StrutProperties.Zyy = StrutFunctions.PipeZ(Width, Slash, CountryLookup.Project3D.GeneralInfo.ag)
+        StrutProperties.J = StrutFunctions.PipeJ(Width, Slash, CountryLookup.Project3D.GeneralInfo.af)
         StrutProperties.Cw = 0
         StrutProperties.W = StrutProperties.A / cm2 * cm3
-        Dim Unittype As Int32 = ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem
+        Dim Unittype As Int32 = CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem
         Dim U As UnitConversions.UnitConversion
         If Unittype >= 2 Then
 
-            StrutProperties.W *= (UnitConversions.MaterialTable(ModelInfo.GeneralInfo.UnitSystem - 1).CrossSectionArea / UnitConversions.MaterialTable(0).CrossSectionArea)
+            StrutProperties.W *= (UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).CrossSectionArea / UnitConversions.MaterialTable(0).CrossSectionArea)
 
-            StrutProperties.W *= (UnitConversions.MaterialTable(0).Weight / UnitConversions.MaterialTable(ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem - 1).Weight)
+            StrutProperties.W *= (UnitConversions.MaterialTable(0).Weight / UnitConversions.MaterialTable(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).d.UnitSystem - 1).Weight)
 
         End If
         U = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(Unittype - 1), UnitConversions.MaterialTable(Unittype - 1))
-        If ModelInfo.GeneralInfo.UnitSystem <> 15 OrElse Math.Round(StrutProperties.W, U.t) <> 0 Then
+        If CountryLookup.GeneralInfo.UnitSystem <> 15 OrElse Math.Round(StrutProperties.W, U.t) <> 0 Then
             SteelBeamXml.ModifyUnits_SteelBeam(StrutProperties, U, False)
         End If
         UpdateStrutForm(StrutProperties)

@@ -12,12 +12,12 @@ Public Class FRM_StoneColumnSections
             ColumnList.Enabled = True
         Next
         '************
-        For i = 1 To ModelInfo.Project3D.SoilProfile3D.Count - 1
-            SoilComboBox.Items.Add(ModelInfo.Project3D.SoilProfile3D(i).Name)
+        For i = 1 To CountryLookup.Project3D.SoilProfile3D.Count - 1
+            SoilComboBox.Items.Add(CountryLookup.Project3D.SoilProfile3D(i).Name)
         Next
-        UpdateGTlist(ModelInfo.Project3D.GeoTextiles, GeosyntheticComboBox)
-        ProjectNameLabel.Text = ModelInfo.Project3D.GeneralInfo.pan
-        JInfoLabel.Text = ModelInfo.Project3D.GeneralInfo.b & "-" & ModelInfo.Project3D.GeneralInfo.pan
+        UpdateGTlist(CountryLookup.Project3D.GeoTextiles, GeosyntheticComboBox)
+        ProjectNameLabel.Text = CountryLookup.Project3D.GeneralInfo.pan
+        JInfoLabel.Text = CountryLookup.Project3D.GeneralInfo.b & "-" & CountryLookup.Project3D.GeneralInfo.pan
         '*************
         If kz > SOILS.Count - 1 Then kz = SOILS.Count - 1
         If kz >= 0 Then ColumnList.SelectedIndex = kz
@@ -66,12 +66,12 @@ Public Class FRM_StoneColumnSections
         Dim Ts As Integer = GeosyntheticComboBox.SelectedIndex
         Dim Form = New FRM_Geotextiles(Ts, AppState.doNotDeleteItem, AppState.doNotDeleteItem)
         If Form.GetValues = True Then
-            UpdateGTlist(ModelInfo.Project3D.GeoTextiles, GeosyntheticComboBox)
-            Dim I As Integer = ReinforcementLists.GeoTextile.ReturnIndexFromTag(L.Item(k).GeosyntheticTag, ModelInfo.Project3D.GeoTextiles)
+            UpdateGTlist(CountryLookup.Project3D.GeoTextiles, GeosyntheticComboBox)
+            Dim I As Integer = ReinforcementLists.GeoTextile.ReturnIndexFromTag(L.Item(k).GeosyntheticTag, CountryLookup.Project3D.GeoTextiles)
             If I < 0 Then
                 L.Item(k).GeosyntheticTag = ""
             Else
-                L.Item(k).Area = ModelInfo.Project3D.GeoTextiles.Item(I).J
+                L.Item(k).Area = CountryLookup.Project3D.GeoTextiles.Item(I).J
                 JTextBox.Text = CStr(L.Item(k).Area)
             End If
             GeosyntheticComboBox.SelectedIndex = I + 1
@@ -100,7 +100,7 @@ Public Class FRM_StoneColumnSections
             s.Zone.StageProperties.Add(New SoilModel.StageProperty With {.OCR = 1.0, .MyStage = 0, .SoilIndex = 1})
         End If
         SoilComboBox.SelectedIndex = s.Zone.SoilIndex.Item(0) - 1
-        Dim I As Integer = ReinforcementLists.GeoTextile.ReturnIndexFromTag(s.GeosyntheticTag, ModelInfo.Project3D.GeoTextiles)
+        Dim I As Integer = ReinforcementLists.GeoTextile.ReturnIndexFromTag(s.GeosyntheticTag, CountryLookup.Project3D.GeoTextiles)
         I = I + 1
         GeosyntheticComboBox.SelectedIndex = I
         JModeComboBox.SelectedIndex = s.J_MODE
@@ -114,7 +114,7 @@ Public Class FRM_StoneColumnSections
         If I < 0 Then
             L.Item(k).GeosyntheticTag = ""
         Else
-            L.Item(k).GeosyntheticTag = ModelInfo.Project3D.GeoTextiles.Item(I).TAG
+            L.Item(k).GeosyntheticTag = CountryLookup.Project3D.GeoTextiles.Item(I).TAG
         End If
     End Sub
     Private Sub LST_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ColumnList.SelectedIndexChanged

@@ -35,50 +35,50 @@ Partial Public Class FRM_StructuralMaterials
 
         Dim i1 As Integer
         'Concrete
-        i1 = ModelInfo.Project3D.Concrete.GetUpperBound(NumericConstants.GetInt(1))
+        i1 = CountryLookup.Project3D.Concrete.GetUpperBound(NumericConstants.GetInt(1))
         ReDim _concreteMaterials(i1 + NumericConstants.GetInt(0) - 1), _concreteIndices(i1 + NumericConstants.GetInt(0) - 1)
         For i4 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-            MaterialRoutines.Copy_Material(ModelInfo.Project3D.Concrete(i4), _concreteMaterials(i4))
+            MaterialRoutines.Copy_Material(CountryLookup.Project3D.Concrete(i4), _concreteMaterials(i4))
             _concreteIndices(i4) = i4
         Next i4
 
         'Steel
-        i1 = ModelInfo.Project3D.Steel.GetUpperBound(NumericConstants.GetInt(1))
+        i1 = CountryLookup.Project3D.Steel.GetUpperBound(NumericConstants.GetInt(1))
         ReDim _steelMaterials(i1 + NumericConstants.GetInt(0) - 1)
         ReDim _steelIndices(i1 + NumericConstants.GetInt(0) - 1)
         For i2 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-            MaterialRoutines.Copy_Material(ModelInfo.Project3D.Steel(i2), _steelMaterials(i2))
+            MaterialRoutines.Copy_Material(CountryLookup.Project3D.Steel(i2), _steelMaterials(i2))
             _steelIndices(i2) = i2
         Next i2
 
         'Rebar Steel
-        i1 = ModelInfo.Project3D.RebarSteel.GetUpperBound(NumericConstants.GetInt(1))
+        i1 = CountryLookup.Project3D.RebarSteel.GetUpperBound(NumericConstants.GetInt(1))
         ReDim _rebarMaterials(i1 + NumericConstants.GetInt(0) - 1)
         ReDim _rebarIndices(i1 + NumericConstants.GetInt(0) - 1)
         For i4 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-            MaterialRoutines.Copy_Material(ModelInfo.Project3D.RebarSteel(i4), _rebarMaterials(i4))
+            MaterialRoutines.Copy_Material(CountryLookup.Project3D.RebarSteel(i4), _rebarMaterials(i4))
             _rebarIndices(i4) = i4
         Next i4
 
         'Materials existing
         Try    'in case of older version 
             'Bolts
-            i1 = ModelInfo.Project3D.BoltCores.GetUpperBound(NumericConstants.GetInt(1))
+            i1 = CountryLookup.Project3D.BoltCores.GetUpperBound(NumericConstants.GetInt(1))
             ReDim _secondaryMaterials(i1 + NumericConstants.GetInt(0) - 1)
             ReDim _resultIndexes(i1 + NumericConstants.GetInt(0) - 1)
             For i3 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-                MaterialRoutines.Copy_Material(ModelInfo.Project3D.BoltCores(i3), _secondaryMaterials(i3))
+                MaterialRoutines.Copy_Material(CountryLookup.Project3D.BoltCores(i3), _secondaryMaterials(i3))
                 _resultIndexes(i3) = i3
             Next i3
         Catch ex As Exception
         End Try
 
         Try    'in case of older version 
-            i1 = ModelInfo.Project3D.BoltSteel.GetUpperBound(NumericConstants.GetInt(1))
+            i1 = CountryLookup.Project3D.BoltSteel.GetUpperBound(NumericConstants.GetInt(1))
             ReDim _otherMaterials(i1 + NumericConstants.GetInt(0) - 1)
             ReDim _otherIndices(i1 + NumericConstants.GetInt(0) - 1)
             For i3 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-                MaterialRoutines.Copy_Material(ModelInfo.Project3D.BoltSteel(i3), _otherMaterials(i3))
+                MaterialRoutines.Copy_Material(CountryLookup.Project3D.BoltSteel(i3), _otherMaterials(i3))
                 _otherIndices(i3) = i3
             Next i3
         Catch ex As Exception
@@ -94,7 +94,7 @@ Partial Public Class FRM_StructuralMaterials
         Update_LST_Mat(OtherList, _otherMaterials)
 
 
-        UpdateMyUnits(ModelInfo.GeneralInfo())
+        UpdateMyUnits(CountryLookup.GeneralInfo())
 
         Try
 
@@ -173,7 +173,7 @@ Partial Public Class FRM_StructuralMaterials
 
         If GetVals Then
             Call GetMatVals()
-            Call SummaryTableBuilder.ResetALLDesignSections(ModelInfo.DesignSections())
+            Call SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections())
         End If
 
         Try
@@ -274,9 +274,9 @@ Partial Public Class FRM_StructuralMaterials
         Try
 
             Dim i1 As Integer = _steelMaterials.GetUpperBound(NumericConstants.GetInt(1))
-            ReDim Preserve ModelInfo.Project3D.Steel(i1 + NumericConstants.GetInt(0) - 1)
+            ReDim Preserve CountryLookup.Project3D.Steel(i1 + NumericConstants.GetInt(0) - 1)
             For i3 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-                MaterialRoutines.Copy_Material(_steelMaterials(i3), ModelInfo.Project3D.Steel(i3))
+                MaterialRoutines.Copy_Material(_steelMaterials(i3), CountryLookup.Project3D.Steel(i3))
             Next i3
 
         Catch ex As Exception
@@ -287,9 +287,9 @@ Partial Public Class FRM_StructuralMaterials
         Try
 
             Dim i1 As Integer = _concreteMaterials.GetUpperBound(NumericConstants.GetInt(1))
-            ReDim Preserve ModelInfo.Project3D.Concrete(i1 + NumericConstants.GetInt(0) - 1)
+            ReDim Preserve CountryLookup.Project3D.Concrete(i1 + NumericConstants.GetInt(0) - 1)
             For i3 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-                MaterialRoutines.Copy_Material(_concreteMaterials(i3), ModelInfo.Project3D.Concrete(i3))
+                MaterialRoutines.Copy_Material(_concreteMaterials(i3), CountryLookup.Project3D.Concrete(i3))
             Next i3
 
         Catch ex As Exception
@@ -299,9 +299,9 @@ Partial Public Class FRM_StructuralMaterials
         Try
 
             Dim i1 As Integer = _rebarMaterials.GetUpperBound(NumericConstants.GetInt(1))
-            ReDim Preserve ModelInfo.Project3D.RebarSteel(i1 + NumericConstants.GetInt(0) - 1)
+            ReDim Preserve CountryLookup.Project3D.RebarSteel(i1 + NumericConstants.GetInt(0) - 1)
             For i3 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-                MaterialRoutines.Copy_Material(_rebarMaterials(i3), ModelInfo.Project3D.RebarSteel(i3))
+                MaterialRoutines.Copy_Material(_rebarMaterials(i3), CountryLookup.Project3D.RebarSteel(i3))
             Next i3
 
         Catch ex As Exception
@@ -310,9 +310,9 @@ Partial Public Class FRM_StructuralMaterials
 
         Try
             Dim i1 As Integer = _secondaryMaterials.GetUpperBound(NumericConstants.GetInt(1))
-            ReDim Preserve ModelInfo.Project3D.BoltCores(i1 + NumericConstants.GetInt(0) - 1)
+            ReDim Preserve CountryLookup.Project3D.BoltCores(i1 + NumericConstants.GetInt(0) - 1)
             For i3 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-                MaterialRoutines.Copy_Material(_secondaryMaterials(i3), ModelInfo.Project3D.BoltCores(i3))
+                MaterialRoutines.Copy_Material(_secondaryMaterials(i3), CountryLookup.Project3D.BoltCores(i3))
             Next i3
 
         Catch ex As Exception
@@ -320,9 +320,9 @@ Partial Public Class FRM_StructuralMaterials
 
         Try
             Dim i1 As Integer = _otherMaterials.GetUpperBound(NumericConstants.GetInt(1))
-            ReDim Preserve ModelInfo.Project3D.BoltSteel(i1 + NumericConstants.GetInt(0) - 1)
+            ReDim Preserve CountryLookup.Project3D.BoltSteel(i1 + NumericConstants.GetInt(0) - 1)
             For i3 = NumericConstants.GetInt(1) To i1 Step NumericConstants.GetInt(0)
-                MaterialRoutines.Copy_Material(_otherMaterials(i3), ModelInfo.Project3D.BoltSteel(i3))
+                MaterialRoutines.Copy_Material(_otherMaterials(i3), CountryLookup.Project3D.BoltSteel(i3))
             Next i3
 
         Catch ex As Exception
@@ -330,7 +330,7 @@ Partial Public Class FRM_StructuralMaterials
         End Try
 
         Try
-            MaterialLibrary.Laminate.CopyList(_gfrpMaterials, ModelInfo.Project3D.GFRP_Materials)
+            MaterialLibrary.Laminate.CopyList(_gfrpMaterials, CountryLookup.Project3D.GFRP_Materials)
         Catch ex As Exception
         End Try
 

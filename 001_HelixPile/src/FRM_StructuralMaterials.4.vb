@@ -481,7 +481,7 @@ Partial Public Class FRM_StructuralMaterials
             Select Case standardIndex
                 Case 0 'US STEEL
                     '-Import the steel section database
-                    MaterialRoutines.StandardUsSteelMaterials(_materialRecords, ModelInfo.Project3D.GeneralInfo.UnitSystem)
+                    MaterialRoutines.StandardUsSteelMaterials(_materialRecords, CountryLookup.Project3D.GeneralInfo.UnitSystem)
 
 
                 Case 1
@@ -535,7 +535,7 @@ Partial Public Class FRM_StructuralMaterials
 
         '+Obtener el material seleccionado
         Try
-            MaterialRoutines.Material_fromSteelWDatabase(MaterialComboBox.Text, _databasePath, _steelMaterials(matIndex), ModelInfo.Project3D.GeneralInfo.UnitSystem)
+            MaterialRoutines.Material_fromSteelWDatabase(MaterialComboBox.Text, _databasePath, _steelMaterials(matIndex), CountryLookup.Project3D.GeneralInfo.UnitSystem)
         Catch ex As Exception
             MsgBox(ex.ToString)
         End Try

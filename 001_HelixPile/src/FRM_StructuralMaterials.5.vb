@@ -28,7 +28,7 @@ Partial Public Class FRM_StructuralMaterials
         If selectedIndex < NumericConstants.phn(1) Then selectedIndex = NumericConstants.phn(1)
 
         Try
-            MaterialRoutines.Material_fromSteelWDatabase(MaterialComboBox.Text, _databasePath, _steelMaterials(ll), ModelInfo.Project3D.GeneralInfo.UnitSystem)
+            MaterialRoutines.Material_fromSteelWDatabase(MaterialComboBox.Text, _databasePath, _steelMaterials(ll), CountryLookup.Project3D.GeneralInfo.UnitSystem)
 
             SteelList.Items.Add(_steelMaterials(ll).Name)
 

@@ -61,7 +61,7 @@ Partial Public Class FRM_StructuralMaterials
             Case 5
                 Dim INewMaterialID As Integer = Me._gfrpMaterials.Count
                 Dim NewMaterial As New MaterialLibrary.Laminate
-                NewMaterial.SetStandardASTM_D7957(ModelInfo.GeneralInfo().UnitSystem)
+                NewMaterial.SetStandardASTM_D7957(CountryLookup.GeneralInfo().UnitSystem)
                 NewMaterial.Name = "Material.GFRP.Composite." & INewMaterialID
                 Me._gfrpIndices.Add(INewMaterialID)
                 Me._gfrpMaterials.Add(NewMaterial)
@@ -227,7 +227,7 @@ Partial Public Class FRM_StructuralMaterials
         Call MaterialRoutines.ResetMat(NewMaterial)
         Try
             Name = Me.RebarComboBox.Text
-            IFound = MaterialRoutines.ReinforcementMaterials_GetFromDataBase(Name, Me.ConcreteUnits.SelectedIndex, ModelInfo.Project3D.GeneralInfo, NewMaterial)
+            IFound = MaterialRoutines.ReinforcementMaterials_GetFromDataBase(Name, Me.ConcreteUnits.SelectedIndex, CountryLookup.Project3D.GeneralInfo, NewMaterial)
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Exclamation)
             IFound = False
@@ -250,7 +250,7 @@ Partial Public Class FRM_StructuralMaterials
     End Sub
 
     Private Sub BTN_TIMBER_DEFAULT_Click(sender As Object, e As EventArgs) Handles TimberDefaultButton.Click
-        Call MaterialRoutines.DefaultTimberMaterials(Me._otherMaterials, ModelInfo.Project3D.GeneralInfo.UnitSystem)
+        Call MaterialRoutines.DefaultTimberMaterials(Me._otherMaterials, CountryLookup.Project3D.GeneralInfo.UnitSystem)
         ReDim Preserve Me._otherIndices(Me._otherMaterials.GetUpperBound(0))
         Call Update_LST_Mat(Me.OtherList, Me._otherMaterials)
         Me.OtherList.SelectedIndex = 0

@@ -23,11 +23,11 @@ Public Class FRM_SuProfile
             ProfileListBox.Items.Add(Su(j).Name)
         Next
 
-        If ModelInfo.Project3D.GeneralInfo.UnitSystem > 1 Then DV = 11
+        If CountryLookup.Project3D.GeneralInfo.UnitSystem > 1 Then DV = 11
 
         'grid başlıklarına birim ekleme
-        ElevationColumn.HeaderText = ElevationColumn.HeaderText & " [" & ModelInfo.Project3D.GeneralInfo.LengthUnit & "]"
-        SuColumn.HeaderText = SuColumn.HeaderText & " [" & ModelInfo.Project3D.GeneralInfo.StressUnit & "]"
+        ElevationColumn.HeaderText = ElevationColumn.HeaderText & " [" & CountryLookup.Project3D.GeneralInfo.LengthUnit & "]"
+        SuColumn.HeaderText = SuColumn.HeaderText & " [" & CountryLookup.Project3D.GeneralInfo.StressUnit & "]"
 
         If CamInd >= 0 Then
             If Su.Count > 0 Then
@@ -51,8 +51,8 @@ Public Class FRM_SuProfile
     End Sub
     Private Sub UpdateSoilComb(ByRef Comb As ComboBox)
         Comb.Items.Add("Homojen Zemin")
-        For j = 1 To ModelInfo.Project3D.Soil_Profiles.Count - 1
-            Comb.Items.Add(ModelInfo.Project3D.Soil_Profiles(j).Name)
+        For j = 1 To CountryLookup.Project3D.Soil_Profiles.Count - 1
+            Comb.Items.Add(CountryLookup.Project3D.Soil_Profiles(j).Name)
         Next
     End Sub
 

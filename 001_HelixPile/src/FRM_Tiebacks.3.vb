@@ -78,10 +78,10 @@ Partial Public Class FRM_Tiebacks
         Dim index As Integer = TiebackList.SelectedIndex
         _tiebacks(index).Afix = sender.Text
         Try
-            _tiebacks(index).YieldStrength = ModelInfo.RebarSteel(_tiebacks(index).RebarMatIndex).Ft(0)
+            _tiebacks(index).YieldStrength = CountryLookup.RebarSteel(_tiebacks(index).RebarMatIndex).Ft(0)
 
-            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(ModelInfo.GeneralInfo(), SteelCodes.CodeRecords(ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
-            _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(ModelInfo.GeneralInfo(), _tiebacks(index).AllSTR), BinaryResources.GetInt(3))
+            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
+            _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(index).AllSTR), BinaryResources.GetInt(3))
             _tiebacks(index).Fall = Round(_tiebacks(index).Fall, BinaryResources.GetInt(3))
             _tiebacks(index).Fmax = Round(_tiebacks(index).Fmax, BinaryResources.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(index).Fmax
@@ -107,9 +107,9 @@ Partial Public Class FRM_Tiebacks
         Dim index As Integer = TiebackList.SelectedIndex
         _tiebacks(index).Afree = sender.Text
         Try
-            _tiebacks(index).YieldStrength = ModelInfo.RebarSteel(_tiebacks(index).RebarMatIndex).Ft(0)
-            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(ModelInfo.GeneralInfo(), SteelCodes.CodeRecords(ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
-            _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(ModelInfo.GeneralInfo(), SteelCodes.CodeRecords(ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeALL).e), BinaryResources.GetInt(3))
+            _tiebacks(index).YieldStrength = CountryLookup.RebarSteel(_tiebacks(index).RebarMatIndex).Ft(0)
+            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
+            _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeALL).e), BinaryResources.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(index).Fmax
             FallTextBox.Text = _tiebacks(index).Fall
         Catch ex As Exception
@@ -130,9 +130,9 @@ Partial Public Class FRM_Tiebacks
         Dim index As Integer = TiebackList.SelectedIndex
         _tiebacks(index).AllSTR = sender.Text
         Try
-            _tiebacks(index).YieldStrength = ModelInfo.RebarSteel(_tiebacks(index).RebarMatIndex).Ft(0)
-            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(ModelInfo.GeneralInfo(), SteelCodes.CodeRecords(ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
-            _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(ModelInfo.GeneralInfo(), _tiebacks(index).AllSTR), BinaryResources.GetInt(3))
+            _tiebacks(index).YieldStrength = CountryLookup.RebarSteel(_tiebacks(index).RebarMatIndex).Ft(0)
+            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
+            _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(index).AllSTR), BinaryResources.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(index).Fmax
             FallTextBox.Text = _tiebacks(index).Fall
         Catch ex As Exception
@@ -180,9 +180,9 @@ Partial Public Class FRM_Tiebacks
         _tiebacks(index).Afix = Round(BinaryResources.GetDouble(10) * (_tiebacks(index).Dfix ^ BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(15), BinaryResources.GetInt(3))
         AfixBox.Text = Round(_tiebacks(index).Afix, BinaryResources.GetInt(3))
         Try
-            _tiebacks(index).YieldStrength = ModelInfo.RebarSteel(_tiebacks(index).RebarMatIndex).Ft(0)
-            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(ModelInfo.GeneralInfo(), SteelCodes.CodeRecords(ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
-            _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(ModelInfo.GeneralInfo(), _tiebacks(index).AllSTR), BinaryResources.GetInt(3))
+            _tiebacks(index).YieldStrength = CountryLookup.RebarSteel(_tiebacks(index).RebarMatIndex).Ft(0)
+            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
+            _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(index).AllSTR), BinaryResources.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(index).Fmax
             FallTextBox.Text = _tiebacks(index).Fall
         Catch ex As Exception
@@ -204,18 +204,18 @@ Partial Public Class FRM_Tiebacks
         Dim inputText As String = sender.Text
         Dim index As Integer = TiebackList.SelectedIndex
         _tiebacks(index).ConcreteStrength = sender.Text
-        If ModelInfo.DesignSections(_sectionIndex).d.UnitSystem = 0 Then
+        If CountryLookup.DesignSections(_sectionIndex).d.UnitSystem = 0 Then
             _tiebacks(index).ConcreteStrength = sender.Text
             _tiebacks(index).Efix = Round(MaterialRoutines.ConcreteE(_tiebacks(index).ConcreteStrength), 0)
         End If
-        If ModelInfo.DesignSections(_sectionIndex).d.UnitSystem = BinaryResources.GetInt(3) Then
+        If CountryLookup.DesignSections(_sectionIndex).d.UnitSystem = BinaryResources.GetInt(3) Then
             _tiebacks(index).ConcreteStrength = sender.Text
             _tiebacks(index).Efix = Round(MaterialRoutines.ConcreteE(_tiebacks(index).ConcreteStrength * BinaryResources.GetDouble(3395)) / BinaryResources.GetDouble(3395), 0)
         End If
         EfixTextBox.Text = _tiebacks(index).Efix
         Try
-            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(ModelInfo.GeneralInfo(), SteelCodes.CodeRecords(ModelInfo.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
-            _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(ModelInfo.GeneralInfo(), _tiebacks(index).AllSTR), BinaryResources.GetInt(3))
+            _tiebacks(index).Fmax = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(UnitConversions.SelectedLoadCase).MySupportSteelCodeULT).e), BinaryResources.GetInt(3))
+            _tiebacks(index).Fall = Round(_tiebacks(index).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(index).AllSTR), BinaryResources.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(index).Fmax
             FallTextBox.Text = _tiebacks(index).Fall
         Catch ex As Exception

@@ -22,8 +22,8 @@ Partial Public Class FRM_Tiebacks
 
         _tiebacks(L).YieldStrength = a.text
         Try
-            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(ModelInfo.GeneralInfo(), SteelCodes.CodeRecords(ModelInfo.DesignSections(AppState.ActiveDesignSection).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
-            _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(ModelInfo.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
+            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.ActiveDesignSection).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
+            _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(L).Fmax
             FallTextBox.Text = _tiebacks(L).Fall
         Catch ex As Exception
@@ -189,10 +189,10 @@ Partial Public Class FRM_Tiebacks
             DinternalTextBox.Text = 0
         End If
         _tiebacks(L).Astrand = NumericConstants.GetDouble(10) * (Pow(_tiebacks(L).Dstrand, NumericConstants.GetDouble(11)) - Pow(_tiebacks(L).Dinternal, NumericConstants.GetDouble(11))) / NumericConstants.GetDouble(15)
-        _tiebacks(L).Afree = Math.Round(_tiebacks(L).Astrand * _tiebacks(L).Nstrands, ModelInfo.Project3D.GeneralInfo.Precision)
+        _tiebacks(L).Afree = Math.Round(_tiebacks(L).Astrand * _tiebacks(L).Nstrands, CountryLookup.Project3D.GeneralInfo.Precision)
         AfreeTextBox.Text = _tiebacks(L).Afree
 
-        _tiebacks(L).Tieback_SetSxxZxxIxx(ModelInfo.GeneralInfo())
+        _tiebacks(L).Tieback_SetSxxZxxIxx(CountryLookup.GeneralInfo())
 
 
         SxxTextBox.Text = _tiebacks(L).Sxx
@@ -200,9 +200,9 @@ Partial Public Class FRM_Tiebacks
         IxxTextBox.Text = _tiebacks(L).Ixx
 
         Try
-            _tiebacks(L).YieldStrength = ModelInfo.RebarSteel(_tiebacks(L).RebarMatIndex).Ft(0)
-            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(ModelInfo.GeneralInfo(), SteelCodes.CodeRecords(ModelInfo.DesignSections(AppState.ActiveDesignSection).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
-            _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(ModelInfo.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
+            _tiebacks(L).YieldStrength = CountryLookup.RebarSteel(_tiebacks(L).RebarMatIndex).Ft(0)
+            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.ActiveDesignSection).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
+            _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(L).Fmax
             FallTextBox.Text = _tiebacks(L).Fall
             BarNameCombo.SelectedIndex = 0
@@ -251,17 +251,17 @@ Partial Public Class FRM_Tiebacks
             DstrandCombo.Text = _tiebacks(L).Dstrand
         End If
         _tiebacks(L).Astrand = NumericConstants.GetDouble(10) * (Pow(_tiebacks(L).Dstrand, NumericConstants.GetDouble(11)) - Pow(_tiebacks(L).Dinternal, NumericConstants.GetDouble(11))) / NumericConstants.GetDouble(15)
-        _tiebacks(L).Afree = Math.Round(_tiebacks(L).Astrand * _tiebacks(L).Nstrands, ModelInfo.Project3D.GeneralInfo.Precision)
+        _tiebacks(L).Afree = Math.Round(_tiebacks(L).Astrand * _tiebacks(L).Nstrands, CountryLookup.Project3D.GeneralInfo.Precision)
         AfreeTextBox.Text = _tiebacks(L).Afree
-        _tiebacks(L).Tieback_SetSxxZxxIxx(ModelInfo.GeneralInfo())
+        _tiebacks(L).Tieback_SetSxxZxxIxx(CountryLookup.GeneralInfo())
 
         SxxTextBox.Text = _tiebacks(L).Sxx
         IxxCopyTextBox.Text = _tiebacks(L).Zxx
         IxxTextBox.Text = _tiebacks(L).Ixx
         Try
-            _tiebacks(L).YieldStrength = ModelInfo.RebarSteel(_tiebacks(L).RebarMatIndex).Ft(0)
-            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(ModelInfo.GeneralInfo(), SteelCodes.CodeRecords(ModelInfo.DesignSections(AppState.ActiveDesignSection).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
-            _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(ModelInfo.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
+            _tiebacks(L).YieldStrength = CountryLookup.RebarSteel(_tiebacks(L).RebarMatIndex).Ft(0)
+            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.ActiveDesignSection).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
+            _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(L).Fmax
             FallTextBox.Text = _tiebacks(L).Fall
 
@@ -308,9 +308,9 @@ Partial Public Class FRM_Tiebacks
         _tiebacks(L).Afree = Math.Round(_tiebacks(L).Astrand * _tiebacks(L).Nstrands, NumericConstants.GetInt(17))
         AfreeTextBox.Text = _tiebacks(L).Afree
         Try
-            _tiebacks(L).YieldStrength = ModelInfo.RebarSteel(_tiebacks(L).RebarMatIndex).Ft(0)
-            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(ModelInfo.GeneralInfo(), SteelCodes.CodeRecords(ModelInfo.DesignSections(AppState.ActiveDesignSection).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
-            _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(ModelInfo.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
+            _tiebacks(L).YieldStrength = CountryLookup.RebarSteel(_tiebacks(L).RebarMatIndex).Ft(0)
+            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.ActiveDesignSection).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
+            _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(L).Fmax
             FallTextBox.Text = _tiebacks(L).Fall
         Catch
@@ -355,8 +355,8 @@ Partial Public Class FRM_Tiebacks
 
         _tiebacks(L).Efree = a.text
         Try
-            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(ModelInfo.GeneralInfo(), SteelCodes.CodeRecords(ModelInfo.DesignSections(AppState.ActiveDesignSection).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
-            _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(ModelInfo.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
+            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.ActiveDesignSection).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
+            _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(L).Fmax
             FallTextBox.Text = _tiebacks(L).Fall
         Catch ex As Exception
@@ -395,8 +395,8 @@ Partial Public Class FRM_Tiebacks
 
         _tiebacks(L).Efix = a.text
         Try
-            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(ModelInfo.GeneralInfo(), SteelCodes.CodeRecords(ModelInfo.DesignSections(AppState.ActiveDesignSection).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
-            _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(ModelInfo.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
+            _tiebacks(L).Fmax = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.ActiveDesignSection).MySupportSteelCodeULT).StrandStressRatio), NumericConstants.GetInt(3))
+            _tiebacks(L).Fall = Math.Round(_tiebacks(L).TiebackFmax(CountryLookup.GeneralInfo(), _tiebacks(L).AllSTR), NumericConstants.GetInt(3))
             FallDisplayTextBox.Text = _tiebacks(L).Fmax
             FallTextBox.Text = _tiebacks(L).Fall
         Catch ex As Exception

@@ -12,8 +12,8 @@ Partial Public Class FRM_Tiebacks
                 Dim tempFy As Double = sender.Text
                 _tiebacks(GroupIndex).YieldStrength = tempFy
 
-                _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(ModelInfo.GeneralInfo, SteelCodes.CodeRecords(ModelInfo.DesignSections(AppState.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
-                _tiebacks(GroupIndex).Fall = Math.Round(_tiebacks(GroupIndex).TiebackFmax(ModelInfo.GeneralInfo, _tiebacks(GroupIndex).AllSTR), 3)
+                _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
+                _tiebacks(GroupIndex).Fall = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, _tiebacks(GroupIndex).AllSTR), 3)
 
                 FallDisplayTextBox.Text = CStr(_tiebacks(GroupIndex).Fmax)
                 FallTextBox.Text = CStr(_tiebacks(GroupIndex).Fall)
@@ -41,8 +41,8 @@ Partial Public Class FRM_Tiebacks
 
             If result = MsgBoxResult.Ok Then
                 GetValues = True
-                ModelInfo.DesignSections(_sectionIndex).IsCalculated = False
-                ModelInfo.DesignSections(_sectionIndex).Stages(ModelInfo.DesignSections(_sectionIndex).b).IsCalculated = False
+                CountryLookup.DesignSections(_sectionIndex).IsCalculated = False
+                CountryLookup.DesignSections(_sectionIndex).Stages(CountryLookup.DesignSections(_sectionIndex).b).IsCalculated = False
             End If
         Else
             GetValues = True
@@ -63,18 +63,18 @@ Partial Public Class FRM_Tiebacks
 
     Private Sub GetTiebackValues()
         Dim n As Integer = _tiebacks.GetUpperBound(0)
-        ReDim Preserve ModelInfo.Project3D.bk(n)
+        ReDim Preserve CountryLookup.Project3D.bk(n)
         For i As Integer = 0 To n
-            ModelInfo.Project3D.bk(i) = _tiebacks(i)
+            CountryLookup.Project3D.bk(i) = _tiebacks(i)
         Next
         Try
-            Dim c As Integer = ModelInfo.DesignSections().GetUpperBound(0)
+            Dim c As Integer = CountryLookup.DesignSections().GetUpperBound(0)
             For sect As Integer = 0 To c
                 Try
-                    Dim FC As Integer = ModelInfo.DesignSections(sect).u.Count - 1
+                    Dim FC As Integer = CountryLookup.DesignSections(sect).u.Count - 1
                     For i As Integer = 0 To FC
-                        If ModelInfo.DesignSections(sect).u(i).oen.Type = eObjType.TBPull Then
-                            ModelInfo.DesignSections(sect).u(i).oen.Index = Math.Min(ModelInfo.DesignSections(sect).u(i).oen.Index, n)
+                        If CountryLookup.DesignSections(sect).u(i).oen.Type = eObjType.TBPull Then
+                            CountryLookup.DesignSections(sect).u(i).oen.Index = Math.Min(CountryLookup.DesignSections(sect).u(i).oen.Index, n)
 
                         End If
                     Next
@@ -105,9 +105,9 @@ Partial Public Class FRM_Tiebacks
 
                 Try
 
-                    _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(ModelInfo.GeneralInfo, SteelCodes.CodeRecords(ModelInfo.DesignSections(AppState.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
-                    _tiebacks(GroupIndex).Fall = Math.Round(_tiebacks(GroupIndex).TiebackFmax(ModelInfo.GeneralInfo, _tiebacks(GroupIndex).AllSTR), 3)
-                    _tiebacks(GroupIndex).Tieback_SetSxxZxxIxx(ModelInfo.GeneralInfo)
+                    _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
+                    _tiebacks(GroupIndex).Fall = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, _tiebacks(GroupIndex).AllSTR), 3)
+                    _tiebacks(GroupIndex).Tieback_SetSxxZxxIxx(CountryLookup.GeneralInfo)
                     IxxTextBox.Text = CStr(_tiebacks(GroupIndex).Ixx)
                     SxxTextBox.Text = CStr(_tiebacks(GroupIndex).Sxx)
                     IxxCopyTextBox.Text = CStr(_tiebacks(GroupIndex).Ixx)
@@ -189,16 +189,16 @@ Partial Public Class FRM_Tiebacks
             _tiebacks(GroupIndex).BarName = BarTxt
 
             If MatIndex >= 1 Then
-                Dim TiebackRebar As SlabDesign.Rebar = SlabDesign.RebarFrom(ModelInfo.Rebars, BarTxt)
+                Dim TiebackRebar As SlabDesign.Rebar = SlabDesign.RebarFrom(CountryLookup.Rebars, BarTxt)
                 _tiebacks(GroupIndex).Dinternal = 0
                 DinternalTextBox.Text = 0
-                If ModelInfo.DesignSections(_sectionIndex).d.UnitSystem = eUnitSystem.US Then
+                If CountryLookup.DesignSections(_sectionIndex).d.UnitSystem = eUnitSystem.US Then
                     _tiebacks(GroupIndex).Astrand = TiebackRebar.SteelArea
                     _tiebacks(GroupIndex).Dstrand = Math.Round(Math.Sqrt(144 * TiebackRebar.SteelArea / (Math.PI / 4)), 6)
                     _tiebacks(GroupIndex).Afree = TiebackRebar.SteelArea * _tiebacks(GroupIndex).Nstrands
                 End If
-                If ModelInfo.DesignSections(_sectionIndex).d.UnitSystem >= eUnitSystem.SI Then
-                    Dim Units = ModelInfo.DesignSections(_sectionIndex).d
+                If CountryLookup.DesignSections(_sectionIndex).d.UnitSystem >= eUnitSystem.SI Then
+                    Dim Units = CountryLookup.DesignSections(_sectionIndex).d
                     _tiebacks(GroupIndex).Astrand = TiebackRebar.SteelArea
                     _tiebacks(GroupIndex).Dstrand = Math.Round(Math.Sqrt(144 * TiebackRebar.SteelArea / (Math.PI / 4)), 6)
                     _tiebacks(GroupIndex).Afree = TiebackRebar.SteelArea * _tiebacks(GroupIndex).Nstrands
@@ -207,8 +207,8 @@ Partial Public Class FRM_Tiebacks
                 Try
                     DstrandCombo.Text = CStr(_tiebacks(GroupIndex).Dstrand)
                     AfreeTextBox.Text = CStr(_tiebacks(GroupIndex).Afree)
-                    _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(ModelInfo.GeneralInfo, SteelCodes.CodeRecords(ModelInfo.DesignSections(AppState.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
-                    _tiebacks(GroupIndex).Fall = Math.Round(_tiebacks(GroupIndex).TiebackFmax(ModelInfo.GeneralInfo, _tiebacks(GroupIndex).AllSTR), 3)
+                    _tiebacks(GroupIndex).Fmax = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
+                    _tiebacks(GroupIndex).Fall = Math.Round(_tiebacks(GroupIndex).TiebackFmax(CountryLookup.GeneralInfo, _tiebacks(GroupIndex).AllSTR), 3)
 
                     FallDisplayTextBox.Text = CStr(_tiebacks(GroupIndex).Fmax)
                     FallTextBox.Text = CStr(_tiebacks(GroupIndex).Fall)
@@ -263,12 +263,12 @@ Partial Public Class FRM_Tiebacks
     Private Sub UpdateMaterials1()
 
         Try
-            MaterialRoutines.UpdateMaterialList(ConcreteMaterialCombo, ModelInfo.Project3D.Concrete)
+            MaterialRoutines.UpdateMaterialList(ConcreteMaterialCombo, CountryLookup.Project3D.Concrete)
         Catch ex As Exception
 
         End Try
         Try
-            MaterialRoutines.UpdateMaterialList(RebarMaterialCombo, ModelInfo.Project3D.RebarSteel)
+            MaterialRoutines.UpdateMaterialList(RebarMaterialCombo, CountryLookup.Project3D.RebarSteel)
         Catch ex As Exception
 
         End Try
@@ -283,8 +283,8 @@ Partial Public Class FRM_Tiebacks
 
             Try
 
-                Me.FcTextBox.Text = CStr(ModelInfo.Concrete(ConcInd).Fc)
-                Me.EfixTextBox.Text = CStr(Math.Round(ModelInfo.Concrete(ConcInd).E, 3))
+                Me.FcTextBox.Text = CStr(CountryLookup.Concrete(ConcInd).Fc)
+                Me.EfixTextBox.Text = CStr(Math.Round(CountryLookup.Concrete(ConcInd).E, 3))
                 Dim Tiebacktxt As String = sender.Text
                 Dim pileNr As Integer = TiebackList.SelectedIndex
                 _tiebacks(pileNr).ConcMatIndex = ConcInd
@@ -308,8 +308,8 @@ Partial Public Class FRM_Tiebacks
 
             Try
 
-                FyComboBox.Text = CStr(ModelInfo.RebarSteel(SteelInd).Ft(0))
-                EfreeTextBox.Text = CStr(Math.Round(ModelInfo.RebarSteel(SteelInd).E, 3))
+                FyComboBox.Text = CStr(CountryLookup.RebarSteel(SteelInd).Ft(0))
+                EfreeTextBox.Text = CStr(Math.Round(CountryLookup.RebarSteel(SteelInd).E, 3))
                 Dim Tiebacktxt As String = sender.Text
                 Dim pileNr As Integer = TiebackList.SelectedIndex
                 _tiebacks(pileNr).RebarMatIndex = SteelInd
@@ -320,8 +320,8 @@ Partial Public Class FRM_Tiebacks
 
                 Try
 
-                    _tiebacks(pileNr).Fmax = Math.Round(_tiebacks(pileNr).TiebackFmax(ModelInfo.GeneralInfo, SteelCodes.CodeRecords(ModelInfo.DesignSections(AppState.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
-                    _tiebacks(pileNr).Fall = Math.Round(_tiebacks(pileNr).TiebackFmax(ModelInfo.GeneralInfo, _tiebacks(pileNr).AllSTR), 3)
+                    _tiebacks(pileNr).Fmax = Math.Round(_tiebacks(pileNr).TiebackFmax(CountryLookup.GeneralInfo, SteelCodes.CodeRecords(CountryLookup.DesignSections(AppState.SelectedLoadCase).MySupportSteelCodeULT).e), 3)
+                    _tiebacks(pileNr).Fall = Math.Round(_tiebacks(pileNr).TiebackFmax(CountryLookup.GeneralInfo, _tiebacks(pileNr).AllSTR), 3)
 
                     FallDisplayTextBox.Text = CStr(_tiebacks(pileNr).Fmax)
                     FallTextBox.Text = CStr(_tiebacks(pileNr).Fall)
@@ -347,8 +347,8 @@ Partial Public Class FRM_Tiebacks
             Dim ConcInd As Integer = ConcreteMaterialCombo.SelectedIndex
             If ConcInd >= 0 Then
 
-                FcTextBox.Text = CStr(ModelInfo.Concrete(ConcInd).Fc)
-                EfixTextBox.Text = CStr(Math.Round(ModelInfo.Concrete(ConcInd).E, 3))
+                FcTextBox.Text = CStr(CountryLookup.Concrete(ConcInd).Fc)
+                EfixTextBox.Text = CStr(Math.Round(CountryLookup.Concrete(ConcInd).E, 3))
             End If
 
         Catch ex As Exception
@@ -364,7 +364,7 @@ Partial Public Class FRM_Tiebacks
             Dim SteelInd As Integer = RebarMaterialCombo.SelectedIndex
             If SteelInd >= 0 Then
 
-                FyComboBox.Text = CStr(ModelInfo.RebarSteel(SteelInd).Ft(0))
+                FyComboBox.Text = CStr(CountryLookup.RebarSteel(SteelInd).Ft(0))
 
             End If
 

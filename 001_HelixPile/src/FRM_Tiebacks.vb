@@ -16,24 +16,24 @@ Partial Public Class FRM_Tiebacks
         InitFormLocale()
         _sectionIndex = nSectionCur1
         UpdateMaterials1()
-        Dim upper As Integer = ModelInfo.Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1))
+        Dim upper As Integer = CountryLookup.Project3D.Tiebacks.GetUpperBound(NumericConstants.GetInt(1))
         Dim i As Integer
         ReDim Preserve _tiebacks(upper + NumericConstants.GetInt(0) - 1)
-        _tiebacks(NumericConstants.GetInt(1)).Pressure = ModelInfo.Project3D.Tiebacks(NumericConstants.GetInt(1)).Pressure
+        _tiebacks(NumericConstants.GetInt(1)).Pressure = CountryLookup.Project3D.Tiebacks(NumericConstants.GetInt(1)).Pressure
         For i = NumericConstants.GetInt(1) To upper Step NumericConstants.GetInt(0)
-            _tiebacks(i) = ModelInfo.Project3D.Tiebacks(i)
+            _tiebacks(i) = CountryLookup.Project3D.Tiebacks(i)
         Next
-        UpdateMyUnits(ModelInfo.DesignSections(_sectionIndex).Geometry)
-        UpdateUnitLists(ModelInfo.DesignSections(_sectionIndex).Geometry)
+        UpdateMyUnits(CountryLookup.DesignSections(_sectionIndex).Geometry)
+        UpdateUnitLists(CountryLookup.DesignSections(_sectionIndex).Geometry)
         UpdateTBlist(_tiebacks)
         BarNameCombo.Items.Add(StringResources.Decode("", 60383))
-        SlabDesign.UploadARebarCBX(BarNameCombo, ModelInfo.Rebars(), ModelInfo.DesignSections(NumericConstants.GetInt(1)).SizeStandard)
+        SlabDesign.UploadARebarCBX(BarNameCombo, CountryLookup.Rebars(), CountryLookup.DesignSections(NumericConstants.GetInt(1)).SizeStandard)
         DstrandCombo.BeginUpdate()
         Try
-            If ModelInfo.GeneralInfo().UnitSystem >= NumericConstants.GetInt(3) Then
-                DstrandCombo.Items(NumericConstants.GetInt(1)) = Math.Round(NumericConstants.GetDouble(3394) * (AppState.UnitSystems(NumericConstants.GetInt(1)).Dx / AppState.UnitSystems(ModelInfo.GeneralInfo().UnitSystem - NumericConstants.GetInt(0)).Dx), NumericConstants.GetInt(2))
+            If CountryLookup.GeneralInfo().UnitSystem >= NumericConstants.GetInt(3) Then
+                DstrandCombo.Items(NumericConstants.GetInt(1)) = Math.Round(NumericConstants.GetDouble(3394) * (AppState.UnitSystems(NumericConstants.GetInt(1)).Dx / AppState.UnitSystems(CountryLookup.GeneralInfo().UnitSystem - NumericConstants.GetInt(0)).Dx), NumericConstants.GetInt(2))
                 For i = NumericConstants.GetInt(0) To DstrandCombo.Items.Count - NumericConstants.GetInt(0) Step NumericConstants.GetInt(0)
-                    DstrandCombo.Items(i) = Math.Round(NumericConstants.GetDouble(1) * i * (AppState.UnitSystems(NumericConstants.GetInt(0)).Dx / AppState.UnitSystems(ModelInfo.GeneralInfo().UnitSystem - NumericConstants.GetInt(0)).Dx), NumericConstants.GetInt(2))
+                    DstrandCombo.Items(i) = Math.Round(NumericConstants.GetDouble(1) * i * (AppState.UnitSystems(NumericConstants.GetInt(0)).Dx / AppState.UnitSystems(CountryLookup.GeneralInfo().UnitSystem - NumericConstants.GetInt(0)).Dx), NumericConstants.GetInt(2))
                 Next
             End If
         Catch ex As Exception
@@ -48,7 +48,7 @@ Partial Public Class FRM_Tiebacks
         ShowDialog()
         If GetValues Then
             GetTiebackValues()
-            SummaryTableBuilder.ResetALLDesignSections(ModelInfo.DesignSections())
+            SummaryTableBuilder.ResetALLDesignSections(CountryLookup.DesignSections())
         End If
         MyBase.Dispose()
     End Sub

@@ -26,8 +26,8 @@ Public Class FRM_TorqueProfiles
         End If
         EnableBoxes(ProfilesBU)
 
-        FirstValueColumn.HeaderText = FirstValueColumn.HeaderText & " [" & ModelInfo.GeneralInfo().d & "]"
-        SecondValueColumn.HeaderText = SecondValueColumn.HeaderText & " [" & ModelInfo.GeneralInfo().pan & "]"
+        FirstValueColumn.HeaderText = FirstValueColumn.HeaderText & " [" & CountryLookup.GeneralInfo().d & "]"
+        SecondValueColumn.HeaderText = SecondValueColumn.HeaderText & " [" & CountryLookup.GeneralInfo().pan & "]"
 
         ShowDialog()
         If GetValues Then
@@ -42,7 +42,7 @@ Public Class FRM_TorqueProfiles
                 CodeTables.TorqueFactorProfiles = Nothing
                 RecNums = Nothing
             End If
-            Dim DS() As DesignSection = ModelInfo.DesignSections()
+            Dim DS() As DesignSection = CountryLookup.DesignSections()
             ExamineDSforTPROFILE(DS, RecNums)
         End If
     End Sub
@@ -208,7 +208,7 @@ Public Class FRM_TorqueProfiles
         A2 -= 2
         Dim i As Integer
         Dim dpos As Double = 0.06
-        If ModelInfo.GeneralInfo().UnitSystem > 1 Then dpos = 0.2
+        If CountryLookup.GeneralInfo().UnitSystem > 1 Then dpos = 0.2
         Try
             ReDim Preserve ProfilesBU(k).Diameters(A2)
             ReDim Preserve ProfilesBU(k).Factors(A2)

@@ -11,9 +11,9 @@ Public Class FRM_UnitsChange
             NewUnit = GetMe()
             NewUnit -= 0
             If OldUnit <> NewUnit Then
-                UnitConversions.ModifyUnitsNew(OldUnit, NewUnit, UnitConversions.MaterialTable, False, ModelInfo.DesignSections, False)
-                SlabDesign.SetUpUSrebars(ModelInfo.Project3D.Rebars, ModelInfo.DesignSections(1).Geometry.UnitSystem)
-                SlabDesign.SetUpMETRICrebars(ModelInfo.Project3D.Rebars, ModelInfo.DesignSections(1).Geometry.UnitSystem)
+                UnitConversions.ModifyUnitsNew(OldUnit, NewUnit, UnitConversions.MaterialTable, False, CountryLookup.DesignSections, False)
+                SlabDesign.SetUpUSrebars(CountryLookup.Project3D.Rebars, CountryLookup.DesignSections(1).Geometry.UnitSystem)
+                SlabDesign.SetUpMETRICrebars(CountryLookup.Project3D.Rebars, CountryLookup.DesignSections(1).Geometry.UnitSystem)
             End If
         End If
     End Sub

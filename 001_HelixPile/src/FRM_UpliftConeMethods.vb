@@ -10,13 +10,13 @@ Public Class FRM_UpliftConeMethods
 
         If GetVals Then
             GetFRM(DS.Stages(StageNum).UpliftCone)
-            If ApplyToSectionsCheckBox.Checked And ModelInfo.DesignSections().GetUpperBound(0) <> 0 Then
+            If ApplyToSectionsCheckBox.Checked And CountryLookup.DesignSections().GetUpperBound(0) <> 0 Then
 
-                For i = 0 To ModelInfo.DesignSections().GetUpperBound(0)
+                For i = 0 To CountryLookup.DesignSections().GetUpperBound(0)
                     If i <> index Then
                         Dim StgNum = StageNum
-                        StgNum = Math.Min(StgNum, ModelInfo.DesignSections(i).GetNumberOfStages())
-                        GetFRM(ModelInfo.DesignSections(i).Stages(StgNum).UpliftCone)
+                        StgNum = Math.Min(StgNum, CountryLookup.DesignSections(i).GetNumberOfStages())
+                        GetFRM(CountryLookup.DesignSections(i).Stages(StgNum).UpliftCone)
                     End If
                 Next
             End If

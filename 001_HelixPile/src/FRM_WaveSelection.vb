@@ -21,7 +21,7 @@ Public Class FRM_WaveSelection
         ' Add any initialization after the InitializeComponent() call.
         FormLocalizer.InitFormLocale(Me)
         seaState = ParameterTables.ParameterRow.SetDefaultCEM()
-        If ModelInfo.GeneralInfo().UnitSystem = BinaryResources.GetInt(0) Then ConvUnitIS = BinaryResources.GetDouble(310)
+        If CountryLookup.GeneralInfo().UnitSystem = BinaryResources.GetInt(0) Then ConvUnitIS = BinaryResources.GetDouble(310)
         UpdateDGV(seaState, WaveGrid)
         UpdateForm(o)
         ShowDialog()
@@ -36,7 +36,7 @@ Public Class FRM_WaveSelection
             Dim Hmin As Double = CDbl(WaveGrid.Item(BinaryResources.GetInt(17), i).Value)
             Dim Hmax As Double = Math.Round(BinaryResources.GetDouble(248) * (seaState(i).Hmax - Tmin) + Tmin, Digit)
 
-            If ModelInfo.GeneralInfo().UnitSystem = BinaryResources.GetInt(0) Then
+            If CountryLookup.GeneralInfo().UnitSystem = BinaryResources.GetInt(0) Then
                 Tmin = Math.Round(Tmin * ConvUnitIS, Digit)
                 Hmax = Math.Round(Hmax * ConvUnitIS, Digit)
             End If
@@ -64,10 +64,10 @@ Public Class FRM_WaveSelection
     End Sub
 
     Private Sub UpdateForm(ByRef settings As WaveAnalysisModule.WaveAnalysisSettings)
-        HsUnitLabel.Text = ModelInfo.GeneralInfo().LenUnit
-        HUnitLabel.Text = ModelInfo.GeneralInfo().LenUnit
-        H13UnitLabel.Text = ModelInfo.GeneralInfo().LenUnit
-        TlocUnitLabel.Text = ModelInfo.GeneralInfo().LenUnit
+        HsUnitLabel.Text = CountryLookup.GeneralInfo().LenUnit
+        HUnitLabel.Text = CountryLookup.GeneralInfo().LenUnit
+        H13UnitLabel.Text = CountryLookup.GeneralInfo().LenUnit
+        TlocUnitLabel.Text = CountryLookup.GeneralInfo().LenUnit
         HsBox.Text = CStr(settings.Hs)
         HBox.Text = CStr(settings.WaveHeight)
         TpBox.Text = CStr(settings.PeakPeriod)

@@ -7,8 +7,8 @@ Public Class FRM_XMLcalcReview
         ' This call is required by the designer.
         InitializeComponent()
 
-        If ModelInfo.DesignSections(DSindex).IsCalculated Then
-            UpdateXMLcalcs(ModelInfo.DesignSections(DSindex))
+        If CountryLookup.DesignSections(DSindex).IsCalculated Then
+            UpdateXMLcalcs(CountryLookup.DesignSections(DSindex))
         End If
 
         ShowDialog()
@@ -45,7 +45,7 @@ Public Class FRM_XMLcalcReview
 
             MathReport.MathSources.Clear()
 
-            ModelInfo.DesignSections(AppState.SelectedLoadCase).Anchors3(0).myMath.MyXML(1).AddToListOfString(MathReport.MathSources)
+            CountryLookup.DesignSections(AppState.SelectedLoadCase).Anchors3(0).myMath.MyXML(1).AddToListOfString(MathReport.MathSources)
 
             MathReport.produceMathReport()
 

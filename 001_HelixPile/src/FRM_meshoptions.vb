@@ -12,7 +12,7 @@ Public Class FRM_meshoptions
         NpilePyTextBox.Text = Me.meshSettings.meshNpilePY
         RaftFemTextBox.Text = Me.meshSettings.meshraftFEM
         RefinementComboBox.SelectedIndex = Me.meshSettings.meshrefinement
-        SoilUnitLabel.Text = ModelInfo.GeneralInfo().pan
+        SoilUnitLabel.Text = CountryLookup.GeneralInfo().pan
     End Sub
 
     Private Sub BTNOk_Click(sender As Object, e As System.EventArgs) Handles OkButton.Click

@@ -10,13 +10,13 @@ Public Class FRM_projectProperties3DFEM
         FormLocalizer.InitFormLocale(currentForm)
 
         ' Add any initialization after the InitializeComponent() call.
-        SoilMeshUnitLabel.Text = ModelInfo.Project3D.GeneralInfo.pan
-        XMinUnitLabel.Text = ModelInfo.Project3D.GeneralInfo.pan
-        YMinUnitLabel.Text = ModelInfo.Project3D.GeneralInfo.pan
-        ZMinUnitLabel.Text = ModelInfo.Project3D.GeneralInfo.pan
-        XMaxUnitLabel.Text = ModelInfo.Project3D.GeneralInfo.pan
-        YMaxUnitLabel.Text = ModelInfo.Project3D.GeneralInfo.pan
-        CohesionUnitLabel.Text = ModelInfo.Project3D.GeneralInfo.f
+        SoilMeshUnitLabel.Text = CountryLookup.Project3D.GeneralInfo.pan
+        XMinUnitLabel.Text = CountryLookup.Project3D.GeneralInfo.pan
+        YMinUnitLabel.Text = CountryLookup.Project3D.GeneralInfo.pan
+        ZMinUnitLabel.Text = CountryLookup.Project3D.GeneralInfo.pan
+        XMaxUnitLabel.Text = CountryLookup.Project3D.GeneralInfo.pan
+        YMaxUnitLabel.Text = CountryLookup.Project3D.GeneralInfo.pan
+        CohesionUnitLabel.Text = CountryLookup.Project3D.GeneralInfo.f
 
         Me.femProperties = FEM3dproperties
         XMinTextBox.Text = FEM3dproperties.Xmin
@@ -49,8 +49,8 @@ Public Class FRM_projectProperties3DFEM
         Me.femProperties.FEMenableK0Conditions = EnableK0Check.Checked
         Me.femProperties.UseMinimumCohesion = Me.UseMinCohesionCheck.Checked
         Me.femProperties.MinCohesion = CDbl(Me.MinCohesionTextBox.Text)
-        ModelInfo.Project3D.ek = New FeModelImporter(ModelInfo.Project3D, False, False)
-        ModelInfo.Project3D.ek.CurrentStage = 0
+        CountryLookup.Project3D.ek = New FeModelImporter(CountryLookup.Project3D, False, False)
+        CountryLookup.Project3D.ek.CurrentStage = 0
         Me.femProperties.ModelWallSegmentsAsSingleItems = Me.WallSegmentsSingleCheck.Checked
 
         Me.Close()

@@ -24,11 +24,11 @@ Public Class FRM_slabspring
     Dim spring As New slabSpring
 
     Sub updateUnits()
-        XcUnitLabel.Text = ModelInfo.GeneralInfo.pan
-        YcUnitLabel.Text = ModelInfo.GeneralInfo.pan
-        KxUnitLabel.Text = ModelInfo.GeneralInfo.b + "/" + ModelInfo.GeneralInfo.pan
-        KyUnitLabel.Text = ModelInfo.GeneralInfo.b + "/" + ModelInfo.GeneralInfo.pan
-        KzUnitLabel.Text = ModelInfo.GeneralInfo.b + "/" + ModelInfo.GeneralInfo.pan
+        XcUnitLabel.Text = CountryLookup.GeneralInfo.pan
+        YcUnitLabel.Text = CountryLookup.GeneralInfo.pan
+        KxUnitLabel.Text = CountryLookup.GeneralInfo.b + "/" + CountryLookup.GeneralInfo.pan
+        KyUnitLabel.Text = CountryLookup.GeneralInfo.b + "/" + CountryLookup.GeneralInfo.pan
+        KzUnitLabel.Text = CountryLookup.GeneralInfo.b + "/" + CountryLookup.GeneralInfo.pan
     End Sub
     Private Sub Button2_Click(ByVal a As Object, ByVal b As EventArgs) Handles CancelButton.Click
         Close()

@@ -12,7 +12,7 @@ Public Class FRM_stageProperties3DfEM
         UpdateMyFRM(StageProps(Stg))
         ApplyToStageCombo.SelectedIndex = MyStageIndex
         FromStageCombo.SelectedIndex = 0
-        FromStageToStageEndCombo.SelectedIndex = ModelInfo.Project3D.MaxNumberOfStages()
+        FromStageToStageEndCombo.SelectedIndex = CountryLookup.Project3D.MaxNumberOfStages()
         If changeToDyna = True Then
             AnalysisTypeCombo.SelectedIndex = 2
         End If
@@ -21,7 +21,7 @@ Public Class FRM_stageProperties3DfEM
     End Sub
     Sub UpdateStageListComboBox(ByRef CBX As ComboBox)
         CBX.Items.Clear()
-        For i As Integer = 0 To ModelInfo.Project3D.MaxNumberOfStages()
+        For i As Integer = 0 To CountryLookup.Project3D.MaxNumberOfStages()
             Dim txt = ""
             If txt = "" Then txt = i & " - stage"
             CBX.Items.Add(txt)
@@ -57,9 +57,9 @@ Public Class FRM_stageProperties3DfEM
             DesiredMinIterationsBox.Enabled = True
         End If
 
-        UseMinCohesionCheck.Checked = ModelInfo.Project3D.em.UseMinimumCohesion
-        MinCohesionBox.Text = ModelInfo.Project3D.em.MinCohesion
-        ProjectInfoLabel.Text = ModelInfo.Project3D.GeneralInfo.PileAdmissibleDeflection
+        UseMinCohesionCheck.Checked = CountryLookup.Project3D.em.UseMinimumCohesion
+        MinCohesionBox.Text = CountryLookup.Project3D.em.MinCohesion
+        ProjectInfoLabel.Text = CountryLookup.Project3D.GeneralInfo.PileAdmissibleDeflection
 
     End Sub
 
@@ -84,9 +84,9 @@ Public Class FRM_stageProperties3DfEM
         props.max_iterations = MaxIterationsBox.Text
         props.over_relaxation = OverRelaxationBox.Text
 
-        ModelInfo.Project3D.em.UseMinimumCohesion = UseMinCohesionCheck.Checked
-        ModelInfo.Project3D.em.MinCohesion = MinCohesionBox.Text
-        ModelInfo.Project3D.GeneralInfo.PileAdmissibleDeflection = ProjectInfoLabel.Text
+        CountryLookup.Project3D.em.UseMinimumCohesion = UseMinCohesionCheck.Checked
+        CountryLookup.Project3D.em.MinCohesion = MinCohesionBox.Text
+        CountryLookup.Project3D.GeneralInfo.PileAdmissibleDeflection = ProjectInfoLabel.Text
 
     End Sub
 

@@ -8,40 +8,40 @@ Partial Public Class FormMainNew
         _needsRepaint = True
         _stageChanged = False
 
-        Dim sMsgTitle As String = "Delete Stage: " & ModelInfo.Project3D.DesignSections(nSectionCur).Stages(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage).Name
-        sMsgTitle &= " from Stage " & CStr(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage)
+        Dim sMsgTitle As String = "Delete Stage: " & CountryLookup.Project3D.DesignSections(nSectionCur).Stages(CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage).Name
+        sMsgTitle &= " from Stage " & CStr(CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage)
 
         Dim sMsg As String = UnitConversions.AppTitle & TextDecoder.Decode("", 63716)
         If UnitConversions.StageCount = 1 Then
             sMsg = UnitConversions.AppTitle & TextDecoder.Decode("", 61210)
 
-            sMsgTitle = "Удалить Стадию: " & ModelInfo.Project3D.DesignSections(nSectionCur).Stages(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage).Name
-            sMsgTitle &= " из Стадии " & CStr(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage)
+            sMsgTitle = "Удалить Стадию: " & CountryLookup.Project3D.DesignSections(nSectionCur).Stages(CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage).Name
+            sMsgTitle &= " из Стадии " & CStr(CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage)
         End If
 
         Dim answer As MsgBoxResult = MsgBox(sMsgTitle, CType(BinaryResources.GetInt(2), MsgBoxStyle), sMsg)
 
         If answer = CType(BinaryResources.GetInt(17), MsgBoxResult) Then
             SummaryTableBuilder.PrimaryFlag = True
-            SummaryTableBuilder.DeleteStageDS(ModelInfo.Project3D.DesignSections, nSectionCur, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, False)
+            SummaryTableBuilder.DeleteStageDS(CountryLookup.Project3D.DesignSections, nSectionCur, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, False)
         End If
 
-        ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage = Math.Max(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, 0)
+        CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage = Math.Max(CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, 0)
         Try
-            ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage = Math.Min(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nSectionCur).Stages().Count - 1)
-            Dim nParent As Integer = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
-            Dim nStageCurPrev As Integer = ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage
+            CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage = Math.Min(CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, CountryLookup.Project3D.DesignSections(nSectionCur).Stages().Count - 1)
+            Dim nParent As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
+            Dim nStageCurPrev As Integer = CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage
             Dim maxc() As Integer
             Call SummaryTableBuilder.FindAllChildrenIndexes(maxc, nSectionCur)
             If maxc Is Nothing Then
             Else
                 For iChild As Integer = 0 To maxc.GetUpperBound(0)
                     Dim nChild As Integer = maxc(iChild)
-                    ModelInfo.Project3D.DesignSections(nChild).CurrentStage = Math.Max(0, nStageCurPrev - 1)
+                    CountryLookup.Project3D.DesignSections(nChild).CurrentStage = Math.Max(0, nStageCurPrev - 1)
                 Next
-                ModelInfo.Project3D.DesignSections(nParent).CurrentStage = Math.Max(0, nStageCurPrev - 1)
+                CountryLookup.Project3D.DesignSections(nParent).CurrentStage = Math.Max(0, nStageCurPrev - 1)
             End If
-            SectionTabs.SelectTab(ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage)
+            SectionTabs.SelectTab(CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage)
         Catch ex As Exception
         End Try
 
@@ -59,11 +59,11 @@ Partial Public Class FormMainNew
         _needsRepaint = True
         _stageChanged = False
 
-        Dim nStage As Integer = ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage
-        SummaryTableBuilder.InsertStageDS(ModelInfo.Project3D.DesignSections, nSectionCur, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage)
-        ModelInfo.Project3D.DesignSections(nSectionCur).Nstages = ModelInfo.Project3D.DesignSections(nSectionCur).Stages().Count - 1
+        Dim nStage As Integer = CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage
+        SummaryTableBuilder.InsertStageDS(CountryLookup.Project3D.DesignSections, nSectionCur, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage)
+        CountryLookup.Project3D.DesignSections(nSectionCur).Nstages = CountryLookup.Project3D.DesignSections(nSectionCur).Stages().Count - 1
         _stageChanged = True
-        Update_TBstages(ModelInfo.Project3D.DesignSections(nSectionCur), SectionTabs)
+        Update_TBstages(CountryLookup.Project3D.DesignSections(nSectionCur), SectionTabs)
         Try
             SectionTabs.SelectedIndex = nStage
         Catch
@@ -73,7 +73,7 @@ Partial Public Class FormMainNew
         _needsRepaint = False
         Me.ParentForm.Invalidate()
         Try
-            SectionTabs.SelectedIndex = ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage
+            SectionTabs.SelectedIndex = CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage
         Catch
         End Try
 
@@ -87,7 +87,7 @@ Partial Public Class FormMainNew
             ValueMaskedTextBox.Top = CommandInput.Top
             ValueMaskedTextBox.Height = CommandInput.Height
             ValueMaskedTextBox.Width = CommandInput.Width
-            ValueMaskedTextBox.Text = ModelInfo.Project3D.DesignSections(nSectionCur).Stages(nStage).Name
+            ValueMaskedTextBox.Text = CountryLookup.Project3D.DesignSections(nSectionCur).Stages(nStage).Name
             ValueMaskedTextBox.BringToFront()
             ValueMaskedTextBox.Visible = True
             ValueMaskedTextBox.Show()
@@ -106,10 +106,10 @@ Partial Public Class FormMainNew
             Dim sss1 As String = ValueMaskedTextBox.Text
             Dim nStage As Integer = SectionTabs.SelectedIndex
             If sss1 <> "" Then
-                Dim nParent As Integer = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
-                ModelInfo.Project3D.DesignSections(nParent).Stages(nStage).Name = sss1
+                Dim nParent As Integer = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
+                CountryLookup.Project3D.DesignSections(nParent).Stages(nStage).Name = sss1
                 SectionTabs.TabPages(nStage).Text = sss1
-                SummaryTableBuilder.ExamineAllLinks(nParent, ModelInfo.Project3D.DesignSections)
+                SummaryTableBuilder.ExamineAllLinks(nParent, CountryLookup.Project3D.DesignSections)
                 UnitConversions.ShowNews = True
                 Me.ParentForm.Invalidate()
             End If
@@ -141,7 +141,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_Act_Click(sender As Object, e As EventArgs) As Integer Handles GenActClickMenuItem.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
         Try
             mtag = CInt(sender.Tag.ToString)
 
@@ -151,8 +151,8 @@ Partial Public Class FormMainNew
         GenMenuContextMenu.Tag = mtag
         _lastContextValue = mtag
 
-        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
-        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, CountryLookup.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, CountryLookup.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, CountryLookup.Project3D.DesignSections)
         _lastClickX = -1
         _lastClickY = -1
         DrawRoutines123()
@@ -162,7 +162,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_Deact_Click(sender As Object, e As EventArgs) As Integer Handles GenDeactMenuItem.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
         Try
 
             mtag = CInt(sender.Tag)
@@ -171,8 +171,8 @@ Partial Public Class FormMainNew
         GenMenuContextMenu.Tag = mtag
         _lastContextValue = mtag
 
-        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
-        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, CountryLookup.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, CountryLookup.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, CountryLookup.Project3D.DesignSections)
         _lastClickX = -1
         _lastClickY = -1
         DrawRoutines123()
@@ -184,7 +184,7 @@ Partial Public Class FormMainNew
     Public Function Gen_Edit1_Click(sender As Object, e As EventArgs) As Integer Handles GenEdit1MenuItem.Click
 
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
         Try
 
             mtag = CInt(sender.Tag)
@@ -193,8 +193,8 @@ Partial Public Class FormMainNew
         GenMenuContextMenu.Tag = mtag
         _lastContextValue = mtag
 
-        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
-        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, CountryLookup.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, CountryLookup.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, CountryLookup.Project3D.DesignSections)
         _lastClickX = -1
         _lastClickY = -1
         DrawRoutines123()
@@ -206,7 +206,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_FromAct_Click(sender As Object, e As EventArgs) As Integer Handles ContextFirstLabel.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
         Try
 
             mtag = CInt(sender.Tag)
@@ -215,8 +215,8 @@ Partial Public Class FormMainNew
         GenMenuContextMenu.Tag = mtag
         _lastContextValue = mtag
 
-        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
-        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, CountryLookup.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, CountryLookup.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, CountryLookup.Project3D.DesignSections)
         _lastClickX = -1
         _lastClickY = -1
         UnitConversions.ShowNews = True
@@ -227,7 +227,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_FromDeact_Click(sender As Object, e As EventArgs) As Integer Handles ContextSecondLabel.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
         Try
 
             mtag = CInt(sender.Tag)
@@ -235,8 +235,8 @@ Partial Public Class FormMainNew
         End Try
         _lastContextValue = mtag
 
-        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
-        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, CountryLookup.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, CountryLookup.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, CountryLookup.Project3D.DesignSections)
         _lastClickX = -1
         _lastClickY = -1
         DrawRoutines123()
@@ -249,7 +249,7 @@ Partial Public Class FormMainNew
 
     Public Function Gen_BeforeAct_Click(sender As Object, e As EventArgs) As Integer Handles GenBeforeActMenuItem.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
         Try
             mtag = CInt(sender.Tag)
         Catch ex As Exception
@@ -257,8 +257,8 @@ Partial Public Class FormMainNew
 
         _lastContextValue = mtag
 
-        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
-        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, CountryLookup.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, CountryLookup.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, CountryLookup.Project3D.DesignSections)
         _lastClickX = -1
         _lastClickY = -1
         DrawRoutines123()
@@ -268,7 +268,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_BeforeDeact_Click(sender As Object, e As EventArgs) As Integer Handles GenBeforeDeactMenuItem.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
         Try
             mtag = CInt(sender.Tag)
         Catch ex As Exception
@@ -276,8 +276,8 @@ Partial Public Class FormMainNew
 
         _lastContextValue = mtag
 
-        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
-        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, CountryLookup.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, CountryLookup.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, CountryLookup.Project3D.DesignSections)
         _lastClickX = -1
         _lastClickY = -1
         DrawRoutines123()
@@ -287,7 +287,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_AllAct_Click(sender As Object, e As EventArgs) As Integer Handles GenAllActMenuItem.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
         Try
             mtag = CInt(sender.Tag)
         Catch ex As Exception
@@ -295,8 +295,8 @@ Partial Public Class FormMainNew
 
         _lastContextValue = mtag
 
-        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
-        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, CountryLookup.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, CountryLookup.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, CountryLookup.Project3D.DesignSections)
         _lastClickX = -1
         _lastClickY = -1
         DrawRoutines123()
@@ -306,7 +306,7 @@ Partial Public Class FormMainNew
     End Function
     Public Function Gen_AllDeact_Click(sender As Object, e As EventArgs) As Integer Handles GenAllDeactMenuItem.Click
         Dim mtag As Integer
-        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nSectionCur)
+        Dim nParentDeSect = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nSectionCur)
         Try
             mtag = CInt(sender.Tag)
         Catch ex As Exception
@@ -314,8 +314,8 @@ Partial Public Class FormMainNew
 
         _lastContextValue = mtag
 
-        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, ModelInfo.Project3D.DesignSections(nSectionCur).CurrentStage, ModelInfo.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, ModelInfo.Project3D.DesignSections(nParentDeSect))
-        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, ModelInfo.Project3D.DesignSections)
+        ProfileHitDetector.Handle_ItemContextCommand(_lastClickX, _lastClickY, mtag, CountryLookup.Project3D.DesignSections(nSectionCur).CurrentStage, CountryLookup.Project3D.DesignSections(nParentDeSect).Stages().Count - 1, CountryLookup.Project3D.DesignSections(nParentDeSect))
+        SummaryTableBuilder.ExamineAllLinks(nParentDeSect, CountryLookup.Project3D.DesignSections)
         _lastClickX = -1
         _lastClickY = -1
         DrawRoutines123()
@@ -336,18 +336,18 @@ Partial Public Class FormMainNew
         Try
 
             Dim nPar As Integer = UnitConversions.SelectedLoadCase
-            nPar = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, nPar)
+            nPar = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, nPar)
             If nPar < 0 Then
                 nPar = UnitConversions.SelectedLoadCase
             End If
-            If ModelInfo.Project3D.DesignSections(UnitConversions.SelectedLoadCase).IsCalculated Then
+            If CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).IsCalculated Then
                 nPar = UnitConversions.SelectedLoadCase
             End If
-            PathDetection.UpdateDetectionPaths(ModelInfo.Project3D.DesignSections(nPar), UnitConversions.SelectedLoadCase,
-                                 ModelInfo.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GroundProfile,
+            PathDetection.UpdateDetectionPaths(CountryLookup.Project3D.DesignSections(nPar), UnitConversions.SelectedLoadCase,
+                                 CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).GroundProfile,
                                  nBattrib, nBText, nBExtra, Gr,
                                  a0, nbIDLabel, nbExtra2, fontSTR, fontSTR2, myEpsilon,
-                                 ModelInfo.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Geometry, ModelInfo.Project3D)
+                                 CountryLookup.Project3D.DesignSections(UnitConversions.SelectedLoadCase).Geometry, CountryLookup.Project3D)
         Catch ex As Exception
         End Try
 

@@ -13,7 +13,7 @@ Public Class Form_SpanSections
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        UpdateMaterialList(MaterialComboBox, ModelInfo.Project3D.Concrete)
+        UpdateMaterialList(MaterialComboBox, CountryLookup.Project3D.Concrete)
 
         ShapeTabControl.ItemSize = New Size(0, 1)
         ShapeTabControl.SizeMode = TabSizeMode.Fixed
@@ -98,10 +98,10 @@ Public Class Form_SpanSections
 
         If section.Fc_type < MaterialComboBox.Items.Count Then
             MaterialComboBox.SelectedIndex = section.Fc_type
-            ConcreteComboBox.Text = ModelInfo.Concrete(section.Fc_type).CompressiveStrength
+            ConcreteComboBox.Text = CountryLookup.Concrete(section.Fc_type).CompressiveStrength
         Else
             MaterialComboBox.SelectedIndex = 0
-            ConcreteComboBox.Text = ModelInfo.Concrete(0).CompressiveStrength
+            ConcreteComboBox.Text = CountryLookup.Concrete(0).CompressiveStrength
         End If
 
     End Sub
@@ -120,7 +120,7 @@ Public Class Form_SpanSections
         section.ti = InnerThicknessTextBox.Text
         section.Fc_type = MaterialComboBox.SelectedIndex
 
-        ConcreteComboBox.Text = ModelInfo.Concrete(section.Fc_type).CompressiveStrength
+        ConcreteComboBox.Text = CountryLookup.Concrete(section.Fc_type).CompressiveStrength
 
         'SOCKETS
         section.Nsockets = 0

@@ -13,8 +13,8 @@ Public Class Form_capEdit
         Me.MainTabs.SelectTab(0)
 
         Dim secc As DataGridViewComboBoxColumn = PierGrid.Columns(3)
-        For i = 0 To ModelInfo.NonHelicalSections().Count - 1
-            secc.Items.Add(ModelInfo.NonHelicalSections(i).name())
+        For i = 0 To CountryLookup.NonHelicalSections().Count - 1
+            secc.Items.Add(CountryLookup.NonHelicalSections(i).name())
         Next
 
         secc = PierGrid.Columns(2)
@@ -76,8 +76,8 @@ Public Class Form_capEdit
         Dim frmSec As New FRM_ConcreteSectionsNew(1, 0)
         Dim secc As DataGridViewComboBoxColumn = PierGrid.Columns(3)
         secc.Items.Clear()
-        For i = 0 To ModelInfo.NonHelicalSections().Count - 1
-            secc.Items.Add(ModelInfo.NonHelicalSections(i).name())
+        For i = 0 To CountryLookup.NonHelicalSections().Count - 1
+            secc.Items.Add(CountryLookup.NonHelicalSections(i).name())
         Next
 
     End Sub

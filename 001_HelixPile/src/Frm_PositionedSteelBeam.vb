@@ -14,8 +14,8 @@ Public Class FRM_PositionedSteelBeam
         ' Add any initialization after the InitializeComponent() call.
         BeamPos = BM
 
-        FirstUnitLabel.Text = ModelInfo.GeneralInfo().LTx
-        SecondUnitLabel.Text = ModelInfo.GeneralInfo().LTx
+        FirstUnitLabel.Text = CountryLookup.GeneralInfo().LTx
+        SecondUnitLabel.Text = CountryLookup.GeneralInfo().LTx
 
 
         UpdateFRM(BeamPos)

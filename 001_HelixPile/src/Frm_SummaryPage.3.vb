@@ -39,7 +39,7 @@ Partial Public Class FRM_SummaryPage
     Private Sub listDS_ItemChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SectionSelector.SelectionChangeCommitted
         Try
             Me._designSectionIndex = Me.SectionSelector.SelectedIndex
-            Dim section As DesignSection = ModelInfo.DesignSections(Me._designSectionIndex)
+            Dim section As DesignSection = CountryLookup.DesignSections(Me._designSectionIndex)
             Try
                 Me.CapsSelector.Items.Clear()
                 For i As Integer = 0 To section.Footings.Count - 1 Step 1
@@ -52,7 +52,7 @@ Partial Public Class FRM_SummaryPage
             Me.UpdateCBXforFootingsAndPiles(section)
             Me.DetailGrid.Rows.Clear()
             If Me._isLoaded = True Then
-                PassResultsToGridAllDesignSectionsExtendedViewOneDSallPiles(Me.DetailGrid, ModelInfo.DesignSections(Me._designSectionIndex))
+                PassResultsToGridAllDesignSectionsExtendedViewOneDSallPiles(Me.DetailGrid, CountryLookup.DesignSections(Me._designSectionIndex))
             Else
                 PassResultsToGridAllDesignSectionsExtendedViewOneDS(Me.DetailGrid, section, 0)
             End If
@@ -137,18 +137,18 @@ Partial Public Class FRM_SummaryPage
 
             Me.DetailGrid.Rows.Clear()
             If Me._isLoaded = True Then
-                PassResultsToGridAllDesignSectionsExtendedViewOneDSallPiles(Me.DetailGrid, ModelInfo.DesignSections(Me._designSectionIndex))
+                PassResultsToGridAllDesignSectionsExtendedViewOneDSallPiles(Me.DetailGrid, CountryLookup.DesignSections(Me._designSectionIndex))
 
             Else
-                PassResultsToGridAllDesignSectionsExtendedViewOneDS(Me.DetailGrid, ModelInfo.DesignSections(Me._designSectionIndex), Me._pageCount)
+                PassResultsToGridAllDesignSectionsExtendedViewOneDS(Me.DetailGrid, CountryLookup.DesignSections(Me._designSectionIndex), Me._pageCount)
 
             End If
             Me.PageGrid.Rows.Clear()
-            PassResultsToGridPYcriteriaOneDS(Me.PageGrid, ModelInfo.DesignSections(Me._designSectionIndex), Me._pageCount)
+            PassResultsToGridPYcriteriaOneDS(Me.PageGrid, CountryLookup.DesignSections(Me._designSectionIndex), Me._pageCount)
             Me.StagesPlatesSelector.SelectedIndex = 0
             Dim i As Integer = 0
             i = Math.Max(i, 0)
-            PassResultsToGridPlateResultsStage(Me.LowerGrid, ModelInfo.DesignSections(Me._designSectionIndex), Me._pageCount, i)
+            PassResultsToGridPlateResultsStage(Me.LowerGrid, CountryLookup.DesignSections(Me._designSectionIndex), Me._pageCount, i)
         Catch ex As Exception
         End Try
     End Sub
@@ -284,7 +284,7 @@ Partial Public Class FRM_SummaryPage
     Private Sub CBX_StagesPlates_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles StagesPlatesSelector.SelectedIndexChanged
         Dim stageIndex As Integer = Me.StagesPlatesSelector.SelectedIndex
         stageIndex = Math.Max(stageIndex, 0)
-        PassResultsToGridPlateResultsStage(Me.LowerGrid, ModelInfo.DesignSections(Me._designSectionIndex), 0, stageIndex)
+        PassResultsToGridPlateResultsStage(Me.LowerGrid, CountryLookup.DesignSections(Me._designSectionIndex), 0, stageIndex)
     End Sub
 
     Private Sub BTN_GenReports_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ReportsButton.Click
@@ -309,7 +309,7 @@ Partial Public Class FRM_SummaryPage
         If CapIdx >= 0 Then
             Me.WallSelector.Items.Clear()
             Dim idx As Integer = 0
-            For Each PILE As FootingModule.FootingPile In ModelInfo.DesignSections(DSidx).Footings.Item(CapIdx).Piles
+            For Each PILE As FootingModule.FootingPile In CountryLookup.DesignSections(DSidx).Footings.Item(CapIdx).Piles
                 idx = idx + 1
                 Me.WallSelector.Items.Add(idx.ToString + "  Pile " + PILE.Element.Section.Name)
             Next
@@ -331,18 +331,18 @@ Partial Public Class FRM_SummaryPage
 
         If DSidx >= 0 Then
             Try
-                PassResultsToGridPileCapStageSummary(Me.CapsGrid, ModelInfo.DesignSections(DSidx), 0)
+                PassResultsToGridPileCapStageSummary(Me.CapsGrid, CountryLookup.DesignSections(DSidx), 0)
             Catch ex As Exception
 
             End Try
             Try
 
-                PassResultsToPileCapReinforcementSummary(Me.PlatesGrid, ModelInfo.DesignSections(DSidx), Me.CapsSelector.SelectedIndex)
+                PassResultsToPileCapReinforcementSummary(Me.PlatesGrid, CountryLookup.DesignSections(DSidx), Me.CapsSelector.SelectedIndex)
             Catch ex As Exception
 
             End Try
             Try
-                PassResultsToPileCapPunchingSummary(Me.FootingsGrid, ModelInfo.DesignSections(DSidx), Me.CapsSelector.SelectedIndex)
+                PassResultsToPileCapPunchingSummary(Me.FootingsGrid, CountryLookup.DesignSections(DSidx), Me.CapsSelector.SelectedIndex)
             Catch ex As Exception
 
             End Try
@@ -362,13 +362,13 @@ Partial Public Class FRM_SummaryPage
         Me._isLoaded = Me.ShowAllOption.Checked
         If Me._isLoaded = True Then
             Me.DetailGrid.Rows.Clear()
-            PassResultsToGridAllDesignSectionsExtendedViewOneDSallPiles(Me.DetailGrid, ModelInfo.DesignSections(Me._designSectionIndex))
+            PassResultsToGridAllDesignSectionsExtendedViewOneDSallPiles(Me.DetailGrid, CountryLookup.DesignSections(Me._designSectionIndex))
             Me.ReportPanel.Visible = False
         Else
             Me._pageCount = Me.WallSelector.SelectedIndex
             Me._pageCount = Math.Max(Me._pageCount, 0)
             Me.DetailGrid.Rows.Clear()
-            PassResultsToGridAllDesignSectionsExtendedViewOneDS(Me.DetailGrid, ModelInfo.DesignSections(Me._designSectionIndex), Me._pageCount)
+            PassResultsToGridAllDesignSectionsExtendedViewOneDS(Me.DetailGrid, CountryLookup.DesignSections(Me._designSectionIndex), Me._pageCount)
             Me.ReportPanel.Visible = True
 
         End If

@@ -89,7 +89,7 @@ Public Class GraphicsConcreteCircular : Inherits Graphics2D
         End If
 
         If PRS.PrestressType = 3 Or PRS.PrestressType = 0 Then
-            Dim D0 = ModelInfo.Project3D.ei(PRS.PrestressBarIndex).R.D
+            Dim D0 = CountryLookup.Project3D.ei(PRS.PrestressBarIndex).R.D
             Select Case PRS.PrestressBarLayout
 
                 Case 0
@@ -161,13 +161,13 @@ Public Class GraphicsConcreteCircular : Inherits Graphics2D
         Dim DD As Single
         DD = height / 2 / scf - D / 2
 
-        drawHorizontalDimensions(penconcrete, -D / 2, D / 2, D / 2 + DD * (85 / 75), D / 2 + DD * (85 / 75), Math.Round(D, 3) & ModelInfo.DesignSections(1).d.d, scf, scf)
+        drawHorizontalDimensions(penconcrete, -D / 2, D / 2, D / 2 + DD * (85 / 75), D / 2 + DD * (85 / 75), Math.Round(D, 3) & CountryLookup.DesignSections(1).d.d, scf, scf)
 
-        drawHorizontalDimensions(penconcrete, D / 2 - hc, D / 2, D / 2 + DD * (25 / 75), D / 2 + DD * (25 / 75), Math.Round(hc, 3) & ModelInfo.DesignSections(1).d.d, scf, scf)
+        drawHorizontalDimensions(penconcrete, D / 2 - hc, D / 2, D / 2 + DD * (25 / 75), D / 2 + DD * (25 / 75), Math.Round(hc, 3) & CountryLookup.DesignSections(1).d.d, scf, scf)
 
-        drawHorizontalDimensions(penconcrete, -D / 2 + hc, -D / 2, D / 2 + DD * (25 / 75), D / 2 + DD * (25 / 75), Math.Round(hc, 3) & ModelInfo.DesignSections(1).d.d, scf, scf)
+        drawHorizontalDimensions(penconcrete, -D / 2 + hc, -D / 2, D / 2 + DD * (25 / 75), D / 2 + DD * (25 / 75), Math.Round(hc, 3) & CountryLookup.DesignSections(1).d.d, scf, scf)
 
-        drawHorizontalDimensions(penconcrete, -D / 2 + hc, D / 2 - hc, D / 2 + DD * (25 / 75), D / 2 + DD * (25 / 75), Math.Round(D - 2 * hc, 3) & ModelInfo.DesignSections(1).d.d, scf, scf)
+        drawHorizontalDimensions(penconcrete, -D / 2 + hc, D / 2 - hc, D / 2 + DD * (25 / 75), D / 2 + DD * (25 / 75), Math.Round(D - 2 * hc, 3) & CountryLookup.DesignSections(1).d.d, scf, scf)
 
         If hasuserreinforcement = False Then
             drawCg(1, 1)

@@ -132,7 +132,7 @@ Public Class GraphicsConcreteRec
             Next
         End If 'SB
         If concCage.PrestressType = 2 Or concCage.PrestressType = 1 Then 'prestr
-            Dim pD As Double = ModelInfo.Project3D.ei(concCage.PrestressBarIndex).R.D
+            Dim pD As Double = CountryLookup.Project3D.ei(concCage.PrestressBarIndex).R.D
             Select Case concCage.PrestressBarLayout
                 Case 0 'circular
                     drawCircle(ldimpen, concCage.BarDiameter, scale, 0, 0)
@@ -187,13 +187,13 @@ Public Class GraphicsConcreteRec
         End If '/prestr
         Dim D As Single = Math.Max(SectionWidth, SectionHeight)
         Dim ny As Single = height / 2 / scale - SectionHeight / 2
-        drawHorizontalDimensions(lpen, -SectionWidth / 2, SectionWidth / 2, D / 2 + ny * 1.618, D / 2 + ny * 1.618, Math.Round(SectionWidth, 2) & ModelInfo.DesignSections(0).d.d, scale, scale)
-        drawHorizontalDimensions(lpen, SectionWidth / 2 - CoverWidth, SectionWidth / 2, D / 2 + ny * 1, D / 2 + ny * 1, Math.Round(CoverWidth, 2) & ModelInfo.DesignSections(0).d.d, scale, scale)
-        drawHorizontalDimensions(lpen, -SectionWidth / 2 + CoverWidth, -SectionWidth / 2, D / 2 + ny * 1, D / 2 + ny * 1, Math.Round(CoverWidth, 2) & ModelInfo.DesignSections(0).d.d, scale, scale)
-        drawHorizontalDimensions(lpen, -SectionWidth / 2 + CoverWidth, SectionWidth / 2 - CoverWidth, D / 2 + ny * 1, D / 2 + ny * 1, Math.Round(SectionWidth - 2 * CoverWidth, 2) & ModelInfo.DesignSections(0).d.d, scale, scale)
-        drawHorizontalDimensions(lpen, -SectionWidth / 2, SectionWidth / 2, D / 2 + ny * 1.618, D / 2 + ny * 1.618, Math.Round(SectionWidth, 2) & ModelInfo.DesignSections(0).d.d, scale, scale)
+        drawHorizontalDimensions(lpen, -SectionWidth / 2, SectionWidth / 2, D / 2 + ny * 1.618, D / 2 + ny * 1.618, Math.Round(SectionWidth, 2) & CountryLookup.DesignSections(0).d.d, scale, scale)
+        drawHorizontalDimensions(lpen, SectionWidth / 2 - CoverWidth, SectionWidth / 2, D / 2 + ny * 1, D / 2 + ny * 1, Math.Round(CoverWidth, 2) & CountryLookup.DesignSections(0).d.d, scale, scale)
+        drawHorizontalDimensions(lpen, -SectionWidth / 2 + CoverWidth, -SectionWidth / 2, D / 2 + ny * 1, D / 2 + ny * 1, Math.Round(CoverWidth, 2) & CountryLookup.DesignSections(0).d.d, scale, scale)
+        drawHorizontalDimensions(lpen, -SectionWidth / 2 + CoverWidth, SectionWidth / 2 - CoverWidth, D / 2 + ny * 1, D / 2 + ny * 1, Math.Round(SectionWidth - 2 * CoverWidth, 2) & CountryLookup.DesignSections(0).d.d, scale, scale)
+        drawHorizontalDimensions(lpen, -SectionWidth / 2, SectionWidth / 2, D / 2 + ny * 1.618, D / 2 + ny * 1.618, Math.Round(SectionWidth, 2) & CountryLookup.DesignSections(0).d.d, scale, scale)
         Dim nx As Single = width / 2 / scale - SectionWidth / 2
-        drawVerticalDimensions(lpen, SectionWidth / 2 + nx * 1.618, SectionWidth / 2 + nx * 1.618, -SectionHeight / 2, SectionHeight / 2, Math.Round(SectionHeight, 2) & ModelInfo.DesignSections(0).d.d, scale, scale)
+        drawVerticalDimensions(lpen, SectionWidth / 2 + nx * 1.618, SectionWidth / 2 + nx * 1.618, -SectionHeight / 2, SectionHeight / 2, Math.Round(SectionHeight, 2) & CountryLookup.DesignSections(0).d.d, scale, scale)
         If hasUserReinforcement = False Then
             drawCg(0, 0)
         End If

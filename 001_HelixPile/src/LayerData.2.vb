@@ -38,7 +38,7 @@ Partial Public Class LayerData
 
             EditButton.Enabled = BinaryResources.GetInt(1)
 
-            _boringNames.AddRange(ModelInfo.Project3D.DesignSections(_designSectionIndex).SuProfileTags)
+            _boringNames.AddRange(CountryLookup.Project3D.DesignSections(_designSectionIndex).SuProfileTags)
             Try
                 UpdateSuTagLabel(_boringNames)
             Catch ex As Exception
@@ -46,34 +46,34 @@ Partial Public Class LayerData
             End Try
 
 
-            UpdateMyUnits(ModelInfo.Project3D.DesignSections(BinaryResources.GetInt(1)).d)
-            UpdateSPTrecs(ModelInfo.Project3D.ca, SptCombo)
-            UpdateCPTrecs(ModelInfo.Project3D.bz, CptCombo)
+            UpdateMyUnits(CountryLookup.Project3D.DesignSections(BinaryResources.GetInt(1)).d)
+            UpdateSPTrecs(CountryLookup.Project3D.ca, SptCombo)
+            UpdateCPTrecs(CountryLookup.Project3D.bz, CptCombo)
             Try
-                SptCombo.SelectedIndex = ModelInfo.Project3D.DesignSections(_designSectionIndex).SPTindex + BinaryResources.GetInt(0)
+                SptCombo.SelectedIndex = CountryLookup.Project3D.DesignSections(_designSectionIndex).SPTindex + BinaryResources.GetInt(0)
             Catch ex As Exception
 
             End Try
 
             Try
-                CptCombo.SelectedIndex = ModelInfo.Project3D.DesignSections(_designSectionIndex).CPTindex + BinaryResources.GetInt(0)
+                CptCombo.SelectedIndex = CountryLookup.Project3D.DesignSections(_designSectionIndex).CPTindex + BinaryResources.GetInt(0)
             Catch ex As Exception
 
             End Try
 
 
-            Dim NUmBoring As Integer = ModelInfo.Project3D.Borings.Count - BinaryResources.GetInt(0)
+            Dim NUmBoring As Integer = CountryLookup.Project3D.Borings.Count - BinaryResources.GetInt(0)
 
-            ModelInfo.Project3D.Borings(BinaryResources.GetInt(1)).CopyTo(ModelInfo.Project3D.Borings, _boringList)
+            CountryLookup.Project3D.Borings(BinaryResources.GetInt(1)).CopyTo(CountryLookup.Project3D.Borings, _boringList)
             Try
-                For i = BinaryResources.GetInt(0) To ModelInfo.Project3D.by.Count - BinaryResources.GetInt(0)
-                    ProfileColumn.Items.Add(ModelInfo.Project3D.by(i).Name)
+                For i = BinaryResources.GetInt(0) To CountryLookup.Project3D.by.Count - BinaryResources.GetInt(0)
+                    ProfileColumn.Items.Add(CountryLookup.Project3D.by(i).Name)
                 Next
             Catch ex As Exception
 
             End Try
 
-            UpdateBoringList(ModelInfo.Project3D.Borings)
+            UpdateBoringList(CountryLookup.Project3D.Borings)
             Try
                 BoringListBox.SelectedIndex = _boringIndex - BinaryResources.GetInt(0)
             Catch ex As Exception
@@ -88,7 +88,7 @@ Partial Public Class LayerData
 
         If GetVals Then
             GetForm(AllowSelection)
-            ModelInfo.Project3D.SetBoringCounters()
+            CountryLookup.Project3D.SetBoringCounters()
         End If
     End Sub
 

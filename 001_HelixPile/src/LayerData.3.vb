@@ -19,43 +19,43 @@ Partial Public Class LayerData
             Try
 
 
-                If ModelInfo.Project3D.DesignSections(_designSectionIndex).BoringIndex <> Me.BoringListBox.SelectedIndex + 1 AndAlso SummaryTableBuilder.CheckDSisParent(ModelInfo.Project3D.DesignSections, _designSectionIndex) Then
+                If CountryLookup.Project3D.DesignSections(_designSectionIndex).BoringIndex <> Me.BoringListBox.SelectedIndex + 1 AndAlso SummaryTableBuilder.CheckDSisParent(CountryLookup.Project3D.DesignSections, _designSectionIndex) Then
 
-                    If MsgBox("The boring number for the containing design section  " & _designSectionIndex & " DesignSectionS , " & ModelInfo.Project3D.DesignSections(_designSectionIndex).Name & "  =" & ModelInfo.Project3D.DesignSections(_designSectionIndex).BoringIndex & ", does not match the open boring index " & Me.BoringListBox.SelectedIndex + 1 & " !  Is this OK? ", MsgBoxStyle.YesNo, AppState.AppTitle & StringResources.Decode("", 62908)) = MsgBoxResult.Yes Then
-                        ModelInfo.Project3D.DesignSections(_designSectionIndex).BoringIndex = Me.BoringListBox.SelectedIndex + 1
+                    If MsgBox("The boring number for the containing design section  " & _designSectionIndex & " DesignSectionS , " & CountryLookup.Project3D.DesignSections(_designSectionIndex).Name & "  =" & CountryLookup.Project3D.DesignSections(_designSectionIndex).BoringIndex & ", does not match the open boring index " & Me.BoringListBox.SelectedIndex + 1 & " !  Is this OK? ", MsgBoxStyle.YesNo, AppState.AppTitle & StringResources.Decode("", 62908)) = MsgBoxResult.Yes Then
+                        CountryLookup.Project3D.DesignSections(_designSectionIndex).BoringIndex = Me.BoringListBox.SelectedIndex + 1
                     End If
                 End If
             Catch ex As Exception
 
             End Try
             Try
-                RP = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, _designSectionIndex)
-                ModelInfo.Project3D.DesignSections(RP).SPTindex = Me.SptCombo.SelectedIndex - 1
-                ModelInfo.Project3D.DesignSections(RP).SPTindex = Math.Min(ModelInfo.Project3D.DesignSections(RP).SPTindex, ModelInfo.Project3D.ca.Count - 1)
+                RP = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, _designSectionIndex)
+                CountryLookup.Project3D.DesignSections(RP).SPTindex = Me.SptCombo.SelectedIndex - 1
+                CountryLookup.Project3D.DesignSections(RP).SPTindex = Math.Min(CountryLookup.Project3D.DesignSections(RP).SPTindex, CountryLookup.Project3D.ca.Count - 1)
 
-                For i As Integer = 0 To ModelInfo.Project3D.DesignSections.GetUpperBound(0)
-                    If ModelInfo.Project3D.DesignSections(i).LinkToDesignSection And ModelInfo.Project3D.DesignSections(i).LinkToDesignSection > 0 = RP Then
-                        ModelInfo.Project3D.DesignSections(i).SPTindex = ModelInfo.Project3D.DesignSections(RP).SPTindex
+                For i As Integer = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
+                    If CountryLookup.Project3D.DesignSections(i).LinkToDesignSection And CountryLookup.Project3D.DesignSections(i).LinkToDesignSection > 0 = RP Then
+                        CountryLookup.Project3D.DesignSections(i).SPTindex = CountryLookup.Project3D.DesignSections(RP).SPTindex
                     End If
                 Next i
             Catch ex As Exception
 
             End Try
             Try
-                If (ModelInfo.Project3D.DesignSections(_designSectionIndex).RecommendApplyFEMko(ModelInfo.Project3D.Borings) Or ModelInfo.Project3D.DesignSections(RP).RecommendApplyFEMko(ModelInfo.Project3D.Borings)) AndAlso (ModelInfo.Project3D.DesignSections(_designSectionIndex).UseFE Or ModelInfo.Project3D.DesignSections(RP).UseFE) AndAlso Not ModelInfo.Project3D.DesignSections(_designSectionIndex).FEMenableK0Conditions AndAlso MsgBox("Lateral earth pressures (Ko) are recommended to be applied from the Finite Element Analysis Result.  Would you like to apply this effect?" & vbCrLf & "Note: Enalbing this effect may provide t-z and p-y curves similar to curves provided using Finite Element Results.", MsgBoxStyle.YesNo, AppState.AppTitle & StringResources.Decode("", 61297)) = MsgBoxResult.Yes Then
-                    ModelInfo.Project3D.DesignSections(_designSectionIndex).FEMenableK0Conditions = True
+                If (CountryLookup.Project3D.DesignSections(_designSectionIndex).RecommendApplyFEMko(CountryLookup.Project3D.Borings) Or CountryLookup.Project3D.DesignSections(RP).RecommendApplyFEMko(CountryLookup.Project3D.Borings)) AndAlso (CountryLookup.Project3D.DesignSections(_designSectionIndex).UseFE Or CountryLookup.Project3D.DesignSections(RP).UseFE) AndAlso Not CountryLookup.Project3D.DesignSections(_designSectionIndex).FEMenableK0Conditions AndAlso MsgBox("Lateral earth pressures (Ko) are recommended to be applied from the Finite Element Analysis Result.  Would you like to apply this effect?" & vbCrLf & "Note: Enalbing this effect may provide t-z and p-y curves similar to curves provided using Finite Element Results.", MsgBoxStyle.YesNo, AppState.AppTitle & StringResources.Decode("", 61297)) = MsgBoxResult.Yes Then
+                    CountryLookup.Project3D.DesignSections(_designSectionIndex).FEMenableK0Conditions = True
                 End If
             Catch ex As Exception
 
             End Try
 
             Try
-                RP = SummaryTableBuilder.GetMyDSparent(ModelInfo.Project3D.DesignSections, _designSectionIndex)
-                ModelInfo.Project3D.DesignSections(RP).CPTindex = Me.CptCombo.SelectedIndex - 1
-                ModelInfo.Project3D.DesignSections(RP).CPTindex = Math.Min(ModelInfo.Project3D.DesignSections(RP).CPTindex, ModelInfo.Project3D.bz.Count - 1)
-                For i As Integer = 0 To ModelInfo.Project3D.DesignSections.GetUpperBound(0)
-                    If ModelInfo.Project3D.DesignSections(i).LinkToDesignSection And ModelInfo.Project3D.DesignSections(i).LinkToDesignSection > 0 = RP Then
-                        ModelInfo.Project3D.DesignSections(i).CPTindex = ModelInfo.Project3D.DesignSections(RP).CPTindex
+                RP = SummaryTableBuilder.GetMyDSparent(CountryLookup.Project3D.DesignSections, _designSectionIndex)
+                CountryLookup.Project3D.DesignSections(RP).CPTindex = Me.CptCombo.SelectedIndex - 1
+                CountryLookup.Project3D.DesignSections(RP).CPTindex = Math.Min(CountryLookup.Project3D.DesignSections(RP).CPTindex, CountryLookup.Project3D.bz.Count - 1)
+                For i As Integer = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
+                    If CountryLookup.Project3D.DesignSections(i).LinkToDesignSection And CountryLookup.Project3D.DesignSections(i).LinkToDesignSection > 0 = RP Then
+                        CountryLookup.Project3D.DesignSections(i).CPTindex = CountryLookup.Project3D.DesignSections(RP).CPTindex
                     End If
                 Next i
             Catch ex As Exception
@@ -64,19 +64,19 @@ Partial Public Class LayerData
 
             Try
 
-                ModelInfo.Project3D.DesignSections(RP).SuProfileTags = New List(Of String)
-                ModelInfo.Project3D.DesignSections(RP).SuProfileTags.AddRange(Me._boringNames)
+                CountryLookup.Project3D.DesignSections(RP).SuProfileTags = New List(Of String)
+                CountryLookup.Project3D.DesignSections(RP).SuProfileTags.AddRange(Me._boringNames)
             Catch ex As Exception
 
             End Try
             Try
                 ''If one of the loaded SoilProfiles has a BoringIndex that is greater than the number of Borings that exist
-                Dim NumBorings As Integer = ModelInfo.Project3D.Borings.Count - 1
+                Dim NumBorings As Integer = CountryLookup.Project3D.Borings.Count - 1
                 Dim SS As String = ""
-                For i As Integer = 0 To ModelInfo.Project3D.DesignSections.GetUpperBound(0)
-                    If ModelInfo.Project3D.DesignSections(i).BoringIndex > NumBorings Then
-                        SS = "Design Section #" & ModelInfo.Project3D.DesignSections(i).Name & " SoilProfile has BoringIndex =" & ModelInfo.Project3D.DesignSections(i).BoringIndex & ", but # of borings=" & NumBorings
-                        ModelInfo.Project3D.DesignSections(i).BoringIndex = NumBorings
+                For i As Integer = 0 To CountryLookup.Project3D.DesignSections.GetUpperBound(0)
+                    If CountryLookup.Project3D.DesignSections(i).BoringIndex > NumBorings Then
+                        SS = "Design Section #" & CountryLookup.Project3D.DesignSections(i).Name & " SoilProfile has BoringIndex =" & CountryLookup.Project3D.DesignSections(i).BoringIndex & ", but # of borings=" & NumBorings
+                        CountryLookup.Project3D.DesignSections(i).BoringIndex = NumBorings
                     End If
                 Next i
 
@@ -86,7 +86,7 @@ Partial Public Class LayerData
             Catch ex As Exception
 
             End Try
-            ModelInfo.Project3D.ResetALLDesignSections()
+            CountryLookup.Project3D.ResetALLDesignSections()
         End If
     End Sub
     Private Sub BTNCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
@@ -125,18 +125,18 @@ Partial Public Class LayerData
         _layerTable.Columns.Add(NewColOCR)
         _layerTable.Columns.Add(NewColKo)
 
-        Dim kd = ModelInfo.Project3D.Borings(BoringNo).Layers.Count - 1
-        SurfaceLineModule.LayerCounter = ModelInfo.Project3D.Borings.Count - 1
+        Dim kd = CountryLookup.Project3D.Borings(BoringNo).Layers.Count - 1
+        SurfaceLineModule.LayerCounter = CountryLookup.Project3D.Borings.Count - 1
 
-        ModelInfo.Project3D.Borings(0).CopyTo(ModelInfo.Project3D.Borings, _boringList)
-        For j As Integer = 1 To ModelInfo.Project3D.Borings.Count - 1
+        CountryLookup.Project3D.Borings(0).CopyTo(CountryLookup.Project3D.Borings, _boringList)
+        For j As Integer = 1 To CountryLookup.Project3D.Borings.Count - 1
             BoringListBox.Items.Add(_boringList(j).Name)
         Next
         Me.XCoordinateTextBox.Text = _boringList(BoringNo).X
         Me.YCoordinateTextBox.Text = _boringList(BoringNo).Y
         Me.MaxValueBox.Text = _boringList(BoringNo).Z
         For j As Integer = 1 To kd
-            AddLDATArow(_boringList(BoringNo).Layers(j).EL, ModelInfo.Project3D.by(_boringList(BoringNo).Layers(j).a).
+            AddLDATArow(_boringList(BoringNo).Layers(j).EL, CountryLookup.Project3D.by(_boringList(BoringNo).Layers(j).a).
                         Name, _boringList(BoringNo).Layers(j).OCR, _boringList(BoringNo).Layers(j).Ko)
             _layerTable.AcceptChanges()
         Next
@@ -144,14 +144,14 @@ Partial Public Class LayerData
         LayerGrid.ReadOnly = True
 
         LayerComboBox.Items.Clear()
-        For p As Integer = 1 To ModelInfo.Project3D.by.Count - 1
-            LayerComboBox.Items.Add(ModelInfo.Project3D.by(p).Name)
+        For p As Integer = 1 To CountryLookup.Project3D.by.Count - 1
+            LayerComboBox.Items.Add(CountryLookup.Project3D.by(p).Name)
         Next
         _layerIndex = 0
 
-        Me.ElevationBox.Text = ModelInfo.Project3D.Borings(BoringNo).Layers(1).EL
-        Me.OcrBox.Text = ModelInfo.Project3D.Borings(BoringNo).Layers(1).OCR
-        Me.KoTextBox.Text = ModelInfo.Project3D.Borings(BoringNo).Layers(1).Ko
+        Me.ElevationBox.Text = CountryLookup.Project3D.Borings(BoringNo).Layers(1).EL
+        Me.OcrBox.Text = CountryLookup.Project3D.Borings(BoringNo).Layers(1).OCR
+        Me.KoTextBox.Text = CountryLookup.Project3D.Borings(BoringNo).Layers(1).Ko
 
     End Sub
     Private Sub UpdateLayerGrid(Layer As Integer, BoreNo As Integer, NewSoilLayers As Integer)
@@ -168,7 +168,7 @@ Partial Public Class LayerData
         Try
             For i = 1 To NumRows
                 _layerTable.BeginInit()
-                Me.AddLDATArow(_boringList(BoreNo).Layers(i).EL, ModelInfo.Project3D.by(_boringList(BoreNo).Layers(i).a).
+                Me.AddLDATArow(_boringList(BoreNo).Layers(i).EL, CountryLookup.Project3D.by(_boringList(BoreNo).Layers(i).a).
                             Name, _boringList(BoreNo).Layers(i).OCR, _boringList(BoreNo).Layers(i).Ko)
             Next
         Catch ex As Exception

@@ -58,7 +58,7 @@ Public Class ConcLiangRec
     Dim dFactor As Single
     Public Overrides Sub inputconfinedConcrete(fc, ec, Eyoung, Fsy, type, D, hc)
         Dim fl As Single = Math.Max(CDbl(Math.Round(1824 * D ^ (-0.225), 1)), 2.51)
-        Dim ModelType = ModelInfo.GeneralInfo().UnitSystem
+        Dim ModelType = CountryLookup.GeneralInfo().UnitSystem
         E = (6900 * Math.Sqrt(fl * fc / 1000) + 2070) * 10
 
         c = fl * fc

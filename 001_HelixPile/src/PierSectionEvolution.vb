@@ -33,7 +33,7 @@ Public Class PierSectionEvolution
     End Function
     Public Function getSectionAt(ByRef Li As Double)
         If Me.sectionIds.Count = 1 Then
-            Return ModelInfo.NonHelicalSections(Me.sectionIds(0))
+            Return CountryLookup.NonHelicalSections(Me.sectionIds(0))
         ElseIf sectionIds.Count > 1 Then
             Return getSectionNonPrismatic(Li)
         End If
@@ -41,7 +41,7 @@ Public Class PierSectionEvolution
     Public Function getSectionNonPrismatic(ByRef L As Double)
         For i = 0 To StartLocations.Count - 1
             If L >= StartLocations(i) And L <= EndLocations(i) Then
-                Return ModelInfo.NonHelicalSections(Me.sectionIds(i))
+                Return CountryLookup.NonHelicalSections(Me.sectionIds(i))
             End If
         Next
     End Function

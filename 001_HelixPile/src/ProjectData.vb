@@ -34,7 +34,7 @@ Public Class ProjectData
                 If MessageBox.Show(StringResources.Decode("", 63557) + StringResources.Decode("", 61721), AppState.AppTitle + StringResources.Decode("", 60318), CType(NumericConstants.GetInt(0), MessageBoxButtons), CType(NumericConstants.GetInt(77), MessageBoxIcon)) = NumericConstants.GetInt(0) Then
                     DataAccepted = NumericConstants.GetInt(0) <> 0
                     AppState.IsCalculated = NumericConstants.GetInt(1) <> 0
-                    SummaryTableBuilder.ResetCalculated(ModelInfo.DesignSections(nSectionCur).Stages(), NumericConstants.GetInt(1), NumericConstants.GetInt(0) <> 0)
+                    SummaryTableBuilder.ResetCalculated(CountryLookup.DesignSections(nSectionCur).Stages(), NumericConstants.GetInt(1), NumericConstants.GetInt(0) <> 0)
                 Else
                     DataAccepted = NumericConstants.GetInt(1) <> 0
                 End If
@@ -42,7 +42,7 @@ Public Class ProjectData
                 If MessageBox.Show(StringResources.Decode("", 63320) + StringResources.Decode("", 57907), StringResources.Decode("", 63128), CType(NumericConstants.GetInt(0), MessageBoxButtons), CType(NumericConstants.GetInt(77), MessageBoxIcon)) = NumericConstants.GetInt(0) Then
                     DataAccepted = NumericConstants.GetInt(0) <> 0
                     AppState.IsCalculated = NumericConstants.GetInt(1) <> 0
-                    SummaryTableBuilder.ResetCalculated(ModelInfo.DesignSections(nSectionCur).Stages(), NumericConstants.GetInt(1), NumericConstants.GetInt(0) <> 0)
+                    SummaryTableBuilder.ResetCalculated(CountryLookup.DesignSections(nSectionCur).Stages(), NumericConstants.GetInt(1), NumericConstants.GetInt(0) <> 0)
                 Else
                     DataAccepted = NumericConstants.GetInt(1) <> 0
                 End If
@@ -94,8 +94,8 @@ Public Class ProjectData
         dataForm.PanBox.Text = info.Panel
         dataForm.CodeBox.Text = info.Grade
 
-        dataForm.SectionNameBox.Text = ModelInfo.DesignSections(nSectionCur).Name
-        dataForm.AngleBox.Text = CStr(ModelInfo.DesignSections(nSectionCur).AngleFromY)
+        dataForm.SectionNameBox.Text = CountryLookup.DesignSections(nSectionCur).Name
+        dataForm.AngleBox.Text = CStr(CountryLookup.DesignSections(nSectionCur).AngleFromY)
 
         If info.Keywords Is Nothing Then
             info.Keywords = ""
@@ -151,19 +151,19 @@ Public Class ProjectData
         info.Keywords = dataForm.NoteBoxFive.Text
         info.Reference = dataForm.NoteBoxThree.Text
 
-        For i As Integer = NumericConstants.GetInt(1) To ModelInfo.DesignSections().GetUpperBound(NumericConstants.GetInt(1)) Step NumericConstants.GetInt(0)
-            ModelInfo.DesignSections(i).ProjectInfo.Name = info.Name
-            ModelInfo.DesignSections(i).Geometry.Name = info.Name
-            ModelInfo.DesignSections(i).ProjectInfo.FileNumber = info.FileNumber
-            ModelInfo.DesignSections(i).Geometry.Name = info.FileNumber
-            ModelInfo.DesignSections(i).ProjectInfo.Engineer = info.Engineer
-            ModelInfo.DesignSections(i).Geometry.Name = info.Engineer
+        For i As Integer = NumericConstants.GetInt(1) To CountryLookup.DesignSections().GetUpperBound(NumericConstants.GetInt(1)) Step NumericConstants.GetInt(0)
+            CountryLookup.DesignSections(i).ProjectInfo.Name = info.Name
+            CountryLookup.DesignSections(i).Geometry.Name = info.Name
+            CountryLookup.DesignSections(i).ProjectInfo.FileNumber = info.FileNumber
+            CountryLookup.DesignSections(i).Geometry.Name = info.FileNumber
+            CountryLookup.DesignSections(i).ProjectInfo.Engineer = info.Engineer
+            CountryLookup.DesignSections(i).Geometry.Name = info.Engineer
         Next
 
         Try
             If SectionNameBox.Text = "" Then SectionNameBox.Text = StringResources.Decode("", 57854)
-            ModelInfo.DesignSections(nSectionCur).Name = SectionNameBox.Text
-            ModelInfo.DesignSections(nSectionCur).AngleFromY = CDbl(AngleBox.Text)
+            CountryLookup.DesignSections(nSectionCur).Name = SectionNameBox.Text
+            CountryLookup.DesignSections(nSectionCur).AngleFromY = CDbl(AngleBox.Text)
 
         Catch ex As Exception
         End Try
@@ -233,7 +233,7 @@ Public Class ProjectData
         Try
             ValidateNumber(sender)
             Dim testVal As Double = CDbl(CallByName(sender, StringResources.Decode("", 63599), CallType.Get))
-            If ModelInfo.DesignSections(nSectionCur).UseRightWall Then
+            If CountryLookup.DesignSections(nSectionCur).UseRightWall Then
                 CheckVal = NumericConstants.GetDouble(92) + CDbl(LeftBox.Text)
             End If
             If MetricRadio.Checked = True Then
@@ -425,7 +425,7 @@ Public Class ProjectData
         Dim mOK As Boolean
 
         Try
-            mOK = SoilCodeDefaults.CodeModes(NumericConstants.GetInt(1)).CodeModeCanBeApplied(ModelInfo.DesignSections(), SoilCodeDefaults.CodeModes(Me.CodeIndexComboBox.SelectedIndex), NumericConstants.GetInt(0) <> 0)
+            mOK = SoilCodeDefaults.CodeModes(NumericConstants.GetInt(1)).CodeModeCanBeApplied(CountryLookup.DesignSections(), SoilCodeDefaults.CodeModes(Me.CodeIndexComboBox.SelectedIndex), NumericConstants.GetInt(0) <> 0)
         Catch ex As Exception
 
         End Try
@@ -437,7 +437,7 @@ Public Class ProjectData
         Dim mOK As Boolean = NumericConstants.GetInt(0) <> 0
         If UseCodeCheckBox.Checked Then
             Try
-                mOK = SoilCodeDefaults.CodeModes(NumericConstants.GetInt(1)).CodeModeCanBeApplied(ModelInfo.DesignSections(), SoilCodeDefaults.CodeModes(Me.CodeIndexComboBox.SelectedIndex), NumericConstants.GetInt(0) <> 0)
+                mOK = SoilCodeDefaults.CodeModes(NumericConstants.GetInt(1)).CodeModeCanBeApplied(CountryLookup.DesignSections(), SoilCodeDefaults.CodeModes(Me.CodeIndexComboBox.SelectedIndex), NumericConstants.GetInt(0) <> 0)
             Catch ex As Exception
             End Try
         Else
@@ -450,7 +450,7 @@ Public Class ProjectData
     Private Sub CBX_CodeIndex_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CodeIndexComboBox.SelectionChangeCommitted
         Dim mOK As Boolean
         Try
-            mOK = SoilCodeDefaults.CodeModes(NumericConstants.GetInt(1)).CodeModeCanBeApplied(ModelInfo.DesignSections(), SoilCodeDefaults.CodeModes(Me.CodeIndexComboBox.SelectedIndex), NumericConstants.GetInt(0) <> 0)
+            mOK = SoilCodeDefaults.CodeModes(NumericConstants.GetInt(1)).CodeModeCanBeApplied(CountryLookup.DesignSections(), SoilCodeDefaults.CodeModes(Me.CodeIndexComboBox.SelectedIndex), NumericConstants.GetInt(0) <> 0)
         Catch ex As Exception
 
         End Try

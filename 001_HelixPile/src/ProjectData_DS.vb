@@ -26,31 +26,31 @@ Public Class ProjectData_DS
         'set the current selected cantilever base to the selected cantilever base
         '(this is in case the selected cantilever is currently a link.  if not it is
         'reset to the current cantilever
-        iSelect = SummaryTableBuilder.GetMyDSparent(ModelInfo.DesignSections, iSelect)
+        iSelect = SummaryTableBuilder.GetMyDSparent(CountryLookup.DesignSections, iSelect)
 
         'calls the initialization routine to populate the list of boring point names
         Update_Blist()
 
         'populate the combo box with the list of cantilevers
-        If ModelInfo.DesignSections.GetUpperBound(0) > 0 Then
+        If CountryLookup.DesignSections.GetUpperBound(0) > 0 Then
             LinkSectionCheck.Enabled = True
         Else
             LinkSectionCheck.Enabled = False
         End If
 
-        For i As Integer = 0 To ModelInfo.DesignSections.GetUpperBound(0)
-            LinkSectionCombo.Items.Add(CStr(i) & " " & ModelInfo.DesignSections(i).Name)
+        For i As Integer = 0 To CountryLookup.DesignSections.GetUpperBound(0)
+            LinkSectionCombo.Items.Add(CStr(i) & " " & CountryLookup.DesignSections(i).Name)
         Next
 
         'updates the information displayed in the cantilever data form
-        iUnitSystem = ModelInfo.DesignSections(iSelect).ProjectInfo.UnitSystem
+        iUnitSystem = CountryLookup.DesignSections(iSelect).ProjectInfo.UnitSystem
 
-        SetProjectData(Me, ModelInfo.DesignSections(iSelect).ProjectInfo, ModelInfo.DesignSections(nSectionCur1).ProjectInfo, nSectionCur1)
+        SetProjectData(Me, CountryLookup.DesignSections(iSelect).ProjectInfo, CountryLookup.DesignSections(nSectionCur1).ProjectInfo, nSectionCur1)
 
-        LeftSideLabel.Text = ModelInfo.DesignSections(iSelect).ProjectInfo.Panel
-        BottomHeading.Text = ModelInfo.DesignSections(iSelect).ProjectInfo.Panel
-        RightSideLabel.Text = ModelInfo.DesignSections(iSelect).ProjectInfo.Panel
-        TopHeading.Text = ModelInfo.DesignSections(iSelect).ProjectInfo.Panel
+        LeftSideLabel.Text = CountryLookup.DesignSections(iSelect).ProjectInfo.Panel
+        BottomHeading.Text = CountryLookup.DesignSections(iSelect).ProjectInfo.Panel
+        RightSideLabel.Text = CountryLookup.DesignSections(iSelect).ProjectInfo.Panel
+        TopHeading.Text = CountryLookup.DesignSections(iSelect).ProjectInfo.Panel
         LinkGroup.Visible = False
 
         Me.Height = NumericConstants.GetInt(1067)
@@ -59,12 +59,12 @@ Public Class ProjectData_DS
 
         'capture the data from the form if accepted by the user
         If bAccept = True Then
-            GetProjectInfo(Me, ModelInfo.DesignSections(nSectionCur1).ProjectInfo, True, True, nSectionCur1)
-            GetProjectInfo(Me, ModelInfo.DesignSections(iSelect).ProjectInfo, False, False, iSelect)
-            ModelInfo.DesignSections(nSectionCur1).ResetLeftRightLimits()
-            ModelInfo.DesignSections(iSelect).ResetLeftRightLimits()
+            GetProjectInfo(Me, CountryLookup.DesignSections(nSectionCur1).ProjectInfo, True, True, nSectionCur1)
+            GetProjectInfo(Me, CountryLookup.DesignSections(iSelect).ProjectInfo, False, False, iSelect)
+            CountryLookup.DesignSections(nSectionCur1).ResetLeftRightLimits()
+            CountryLookup.DesignSections(iSelect).ResetLeftRightLimits()
 
-            SummaryTableBuilder.ExamineAllLinks(nSectionCur1, ModelInfo.DesignSections)
+            SummaryTableBuilder.ExamineAllLinks(nSectionCur1, CountryLookup.DesignSections)
         End If
 
         Me.Dispose()
@@ -83,15 +83,15 @@ Public Class ProjectData_DS
         iSelect = nSectionCur1
         iSelect1 = nSectionCur1
 
-        iSelect = SummaryTableBuilder.GetMyDSparent(ModelInfo.DesignSections, iSelect)
+        iSelect = SummaryTableBuilder.GetMyDSparent(CountryLookup.DesignSections, iSelect)
 
         'populates the list of boring points
         Update_Blist()
 
         'diasbles the link button if it is a link
-        If ModelInfo.DesignSections.GetUpperBound(0) > 0 Then
+        If CountryLookup.DesignSections.GetUpperBound(0) > 0 Then
             LinkSectionCheck.Enabled = True
-            If ModelInfo.DesignSections(iSelect).LinkToDesignSection = True Then
+            If CountryLookup.DesignSections(iSelect).LinkToDesignSection = True Then
                 LinkSectionGroup.Enabled = False
                 LimitsGroup.Enabled = False
                 OffsetGroup.Enabled = False
@@ -111,28 +111,28 @@ Public Class ProjectData_DS
         Me.Height = NumericConstants.GetInt(41)
 
         'displays the list of cantilevers
-        For i As Integer = 0 To ModelInfo.DesignSections.GetUpperBound(0)
-            LinkSectionCombo.Items.Add(CStr(i) & "密封墙" & ModelInfo.DesignSections(i).Name)
+        For i As Integer = 0 To CountryLookup.DesignSections.GetUpperBound(0)
+            LinkSectionCombo.Items.Add(CStr(i) & "密封墙" & CountryLookup.DesignSections(i).Name)
         Next
 
         'displays the information for the cantilever being edited
-        iUnitSystem = ModelInfo.DesignSections(iSelect).ProjectInfo.UnitSystem
+        iUnitSystem = CountryLookup.DesignSections(iSelect).ProjectInfo.UnitSystem
 
-        SetProjectData(Me, ModelInfo.DesignSections(iSelect).ProjectInfo, ModelInfo.DesignSections(nSectionCur1).ProjectInfo, nSectionCur1)
+        SetProjectData(Me, CountryLookup.DesignSections(iSelect).ProjectInfo, CountryLookup.DesignSections(nSectionCur1).ProjectInfo, nSectionCur1)
 
-        LeftSideLabel.Text = ModelInfo.DesignSections(iSelect).ProjectInfo.Panel
-        BottomHeading.Text = ModelInfo.DesignSections(iSelect).ProjectInfo.Panel
-        RightSideLabel.Text = ModelInfo.DesignSections(iSelect).ProjectInfo.Panel
-        TopHeading.Text = ModelInfo.DesignSections(iSelect).ProjectInfo.Panel
+        LeftSideLabel.Text = CountryLookup.DesignSections(iSelect).ProjectInfo.Panel
+        BottomHeading.Text = CountryLookup.DesignSections(iSelect).ProjectInfo.Panel
+        RightSideLabel.Text = CountryLookup.DesignSections(iSelect).ProjectInfo.Panel
+        TopHeading.Text = CountryLookup.DesignSections(iSelect).ProjectInfo.Panel
 
         'displays the form
         Me.ShowDialog()
 
         'this stores the data in the form if it has been accepted by the user
         If bAccept = True Then
-            GetProjectInfo(Me, ModelInfo.DesignSections(nSectionCur1).ProjectInfo, True, True, nSectionCur1)
-            GetProjectInfo(Me, ModelInfo.DesignSections(iSelect).ProjectInfo, False, False, iSelect)
-            SummaryTableBuilder.ExamineAllLinks(nSectionCur1, ModelInfo.DesignSections)
+            GetProjectInfo(Me, CountryLookup.DesignSections(nSectionCur1).ProjectInfo, True, True, nSectionCur1)
+            GetProjectInfo(Me, CountryLookup.DesignSections(iSelect).ProjectInfo, False, False, iSelect)
+            SummaryTableBuilder.ExamineAllLinks(nSectionCur1, CountryLookup.DesignSections)
         End If
 
         'clean up after ouselves
@@ -155,7 +155,7 @@ Public Class ProjectData_DS
                 bAccept = False
                 AppState.IsCalculated = False
                 'the next two line set the calculations to be dome
-                SummaryTableBuilder.ResetCalculated(ModelInfo.DesignSections(iSelect).Stages, 0, True)
+                SummaryTableBuilder.ResetCalculated(CountryLookup.DesignSections(iSelect).Stages, 0, True)
 
             Else
 
@@ -178,8 +178,8 @@ Public Class ProjectData_DS
         Dim i As Int32
 
         Try
-            For i = 1 To ModelInfo.Project3D.Borings.Count - 1
-                BoringComboBox.Items.Add(ModelInfo.Project3D.Borings(i).Name)
+            For i = 1 To CountryLookup.Project3D.Borings.Count - 1
+                BoringComboBox.Items.Add(CountryLookup.Project3D.Borings(i).Name)
             Next
         Catch ex As Exception
 
@@ -210,28 +210,28 @@ Public Class ProjectData_DS
         frm.PrimaryNumberBox.Text = info.Panel
         frm.UnitCodeBox.Text = info.Grade
 
-        frm.AngleBox.Text = ModelInfo.DesignSections(iSelect).AngleFromY
-        frm.SectionNameBox.Text = ModelInfo.DesignSections(sectionIndex).Name
+        frm.AngleBox.Text = CountryLookup.DesignSections(iSelect).AngleFromY
+        frm.SectionNameBox.Text = CountryLookup.DesignSections(sectionIndex).Name
 
-        BoringComboBox.SelectedIndex = ModelInfo.DesignSections(iSelect).BoringIndex - 1
+        BoringComboBox.SelectedIndex = CountryLookup.DesignSections(iSelect).BoringIndex - 1
 
         Dim iUB As Int32
         Try
             'sets the selected base cantilever if it has been set previously
-            iUB = ModelInfo.DesignSections.GetUpperBound(0)
-            If ModelInfo.DesignSections(sectionIndex).LinkIndex <= iUB And ModelInfo.DesignSections(sectionIndex).LinkIndex <> sectionIndex Then
-                LinkSectionCombo.SelectedIndex = ModelInfo.DesignSections(sectionIndex).LinkIndex
+            iUB = CountryLookup.DesignSections.GetUpperBound(0)
+            If CountryLookup.DesignSections(sectionIndex).LinkIndex <= iUB And CountryLookup.DesignSections(sectionIndex).LinkIndex <> sectionIndex Then
+                LinkSectionCombo.SelectedIndex = CountryLookup.DesignSections(sectionIndex).LinkIndex
             End If
         Catch e1 As Exception
             LinkSectionCombo.SelectedIndex = iSelect
         End Try
 
         If iUB > 0 Then
-            LinkSectionCheck.Checked = ModelInfo.DesignSections(sectionIndex).LinkToDesignSection
+            LinkSectionCheck.Checked = CountryLookup.DesignSections(sectionIndex).LinkToDesignSection
         Else
 
-            ModelInfo.DesignSections(sectionIndex).LinkToDesignSection = False
-            ModelInfo.DesignSections(sectionIndex).LinkIndex = -1
+            CountryLookup.DesignSections(sectionIndex).LinkToDesignSection = False
+            CountryLookup.DesignSections(sectionIndex).LinkIndex = -1
             LinkSectionCheck.Enabled = False
         End If
     End Sub
@@ -261,36 +261,36 @@ Public Class ProjectData_DS
         If Metric4Radio.Checked = True Then info.UnitSystem = 6
 
         'holds the boring point associated with this segment
-        ModelInfo.DesignSections(iSelect).BoringIndex = BoringComboBox.SelectedIndex + 1
+        CountryLookup.DesignSections(iSelect).BoringIndex = BoringComboBox.SelectedIndex + 1
 
         'saves the name of the cantilever
         Try
             If SectionNameBox.Text = "" Then SectionNameBox.Text = "密封墙 - "
-            ModelInfo.DesignSections(iSelect).AngleFromY = AngleBox.Text
+            CountryLookup.DesignSections(iSelect).AngleFromY = AngleBox.Text
             If assignName = True Then
-                ModelInfo.DesignSections(iSelect1).Name = SectionNameBox.Text
-                ModelInfo.DesignSections(iSelect1).AngleFromY = AngleBox.Text
+                CountryLookup.DesignSections(iSelect1).Name = SectionNameBox.Text
+                CountryLookup.DesignSections(iSelect1).AngleFromY = AngleBox.Text
             End If
         Catch ex As Exception
 
         End Try
-        Dim b1 As Boolean = ModelInfo.DesignSections(iSelect).UseRightWall
+        Dim b1 As Boolean = CountryLookup.DesignSections(iSelect).UseRightWall
 
 
         'set the flag to recalculate the selected design section
         Try
-            SummaryTableBuilder.ResetCalculated(ModelInfo.DesignSections(iSelect).Stages, 0, True)
+            SummaryTableBuilder.ResetCalculated(CountryLookup.DesignSections(iSelect).Stages, 0, True)
         Catch ex As Exception
 
         End Try
 
         Try
-            ModelInfo.DesignSections(iSelect).GroundProfile.Xmax = ModelInfo.DesignSections(iSelect).ProjectInfo.Right
-            ModelInfo.DesignSections(iSelect).GroundProfile.Xmin = ModelInfo.DesignSections(iSelect).ProjectInfo.Left
-            ModelInfo.DesignSections(iSelect).GroundProfile.Ymax = ModelInfo.DesignSections(iSelect).ProjectInfo.Top
-            ModelInfo.DesignSections(iSelect).GroundProfile.Ymin = ModelInfo.DesignSections(iSelect).ProjectInfo.Bottom
+            CountryLookup.DesignSections(iSelect).GroundProfile.Xmax = CountryLookup.DesignSections(iSelect).ProjectInfo.Right
+            CountryLookup.DesignSections(iSelect).GroundProfile.Xmin = CountryLookup.DesignSections(iSelect).ProjectInfo.Left
+            CountryLookup.DesignSections(iSelect).GroundProfile.Ymax = CountryLookup.DesignSections(iSelect).ProjectInfo.Top
+            CountryLookup.DesignSections(iSelect).GroundProfile.Ymin = CountryLookup.DesignSections(iSelect).ProjectInfo.Bottom
 
-            ModelInfo.DesignSections(iSelect).Geometry = ModelInfo.DesignSections(iSelect).ProjectInfo
+            CountryLookup.DesignSections(iSelect).Geometry = CountryLookup.DesignSections(iSelect).ProjectInfo
         Catch ex As Exception
 
         End Try
@@ -299,22 +299,22 @@ Public Class ProjectData_DS
         'assigns the link portion of this cantilever
         If assignLink = True Then
             Try
-                ModelInfo.DesignSections(sectionIndex).LinkToDesignSection = LinkSectionCheck.Checked
-                ModelInfo.DesignSections(sectionIndex).LinkIndex = LinkSectionCombo.SelectedIndex
+                CountryLookup.DesignSections(sectionIndex).LinkToDesignSection = LinkSectionCheck.Checked
+                CountryLookup.DesignSections(sectionIndex).LinkIndex = LinkSectionCombo.SelectedIndex
 
                 'makes sure that cantilever is not its own parent
                 If LinkSectionCombo.SelectedIndex = sectionIndex Then
-                    ModelInfo.DesignSections(sectionIndex).LinkToDesignSection = False
-                    ModelInfo.DesignSections(sectionIndex).LinkIndex = -1
-                ElseIf ModelInfo.DesignSections.GetUpperBound(0) = 0 Then
+                    CountryLookup.DesignSections(sectionIndex).LinkToDesignSection = False
+                    CountryLookup.DesignSections(sectionIndex).LinkIndex = -1
+                ElseIf CountryLookup.DesignSections.GetUpperBound(0) = 0 Then
                     'handles the case where only one design section has been defined
-                    ModelInfo.DesignSections(sectionIndex).LinkToDesignSection = False
-                    ModelInfo.DesignSections(sectionIndex).LinkIndex = -1
+                    CountryLookup.DesignSections(sectionIndex).LinkToDesignSection = False
+                    CountryLookup.DesignSections(sectionIndex).LinkIndex = -1
                 ElseIf LinkSectionCombo.SelectedIndex >= 0 Then
 
-                    If ModelInfo.DesignSections(LinkSectionCombo.SelectedIndex).LinkToDesignSection = True Then
-                        ModelInfo.DesignSections(sectionIndex).LinkToDesignSection = False
-                        ModelInfo.DesignSections(sectionIndex).LinkIndex = -1
+                    If CountryLookup.DesignSections(LinkSectionCombo.SelectedIndex).LinkToDesignSection = True Then
+                        CountryLookup.DesignSections(sectionIndex).LinkToDesignSection = False
+                        CountryLookup.DesignSections(sectionIndex).LinkIndex = -1
                     End If
                 End If
 
@@ -353,17 +353,17 @@ Public Class ProjectData_DS
 
     Private Sub TXT_Xleft_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles LeftLimitBox.Validating
 
-        Dim Xn As Double = NumericConstants.GetDouble(1653) + ModelInfo.DesignSections(iSelect).Anchors3(0).X
+        Dim Xn As Double = NumericConstants.GetDouble(1653) + CountryLookup.DesignSections(iSelect).Anchors3(0).X
 
         Try
-            If ModelInfo.GeneralInfo().UnitSystem > 1 Then
-                Xn = NumericConstants.GetDouble(453) + ModelInfo.DesignSections(iSelect).Anchors3(0).X
+            If CountryLookup.GeneralInfo().UnitSystem > 1 Then
+                Xn = NumericConstants.GetDouble(453) + CountryLookup.DesignSections(iSelect).Anchors3(0).X
             End If
 
             ValidateNumber(sender)
             Dim val As Double = sender.Text
 
-            If MetricRadio.Checked Then Xn = NumericConstants.GetDouble(453) + ModelInfo.DesignSections(iSelect).Anchors3(0).X
+            If MetricRadio.Checked Then Xn = NumericConstants.GetDouble(453) + CountryLookup.DesignSections(iSelect).Anchors3(0).X
 
             If val > Xn Then
                 Beep()
@@ -382,14 +382,14 @@ Public Class ProjectData_DS
     End Sub
 
     Private Sub TXT_Right_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles RightLimitBox.Validating
-        Dim Xn As Double = NumericConstants.GetDouble(92) + ModelInfo.DesignSections(iSelect).Anchors3(0).X
+        Dim Xn As Double = NumericConstants.GetDouble(92) + CountryLookup.DesignSections(iSelect).Anchors3(0).X
 
         Try
 
             ValidateNumber(sender)
             Dim val As Double = sender.Text
 
-            If MetricRadio.Checked = True Then Xn = NumericConstants.GetDouble(60) + ModelInfo.DesignSections(iSelect).Anchors3(0).X
+            If MetricRadio.Checked = True Then Xn = NumericConstants.GetDouble(60) + CountryLookup.DesignSections(iSelect).Anchors3(0).X
 
             If val < Xn Then
                 Beep()
@@ -409,18 +409,18 @@ Public Class ProjectData_DS
     End Sub
 
     Private Sub TXT_TOP_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TopLimitBox.Validating
-        Dim Yn As Double = ModelInfo.DesignSections(iSelect).Anchors3(0).Z + NumericConstants.GetDouble(60)
+        Dim Yn As Double = CountryLookup.DesignSections(iSelect).Anchors3(0).Z + NumericConstants.GetDouble(60)
         Try
             ValidateNumber(sender)
             Dim val As Double = sender.Text
             If EnglishRadio.Checked = True Then
-                Yn = ModelInfo.DesignSections(iSelect).Anchors3(0).Z + NumericConstants.GetDouble(85)
+                Yn = CountryLookup.DesignSections(iSelect).Anchors3(0).Z + NumericConstants.GetDouble(85)
                 If val < Yn Then
                     Beep()
                     Throw New Exception("必须大于以前的值" & CType(Yn, String) & "(请留出空间放置冠梁(" & CType(Yn, String) & ")).")
                 End If
             Else
-                Yn = ModelInfo.DesignSections(iSelect).Anchors3(0).Z + NumericConstants.GetDouble(60)
+                Yn = CountryLookup.DesignSections(iSelect).Anchors3(0).Z + NumericConstants.GetDouble(60)
                 If val < Yn Then
                     Beep()
                     Throw New Exception("必须大于以前的值" & CType(Yn, String) & "(请留出空间放置冠梁(" & CType(Yn, String) & ")).")
@@ -439,24 +439,24 @@ Public Class ProjectData_DS
     End Sub
 
     Private Sub TXT_BOT_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles BottomLimitBox.Validating
-        Dim Yn As Double = ModelInfo.DesignSections(iSelect).Anchors3(0).Z - (ModelInfo.DesignSections(iSelect).Anchors3(0).Lfix - ModelInfo.DesignSections(iSelect).Anchors3(0).Lfree) - NumericConstants.GetDouble(60)
+        Dim Yn As Double = CountryLookup.DesignSections(iSelect).Anchors3(0).Z - (CountryLookup.DesignSections(iSelect).Anchors3(0).Lfix - CountryLookup.DesignSections(iSelect).Anchors3(0).Lfree) - NumericConstants.GetDouble(60)
         Try
             ValidateNumber(sender)
             Dim val As Double = sender.Text
 
             If EnglishRadio.Checked = True Then
-                Yn = ModelInfo.DesignSections(iSelect).Anchors3(0).Z - _
-                     (ModelInfo.DesignSections(iSelect).Anchors3(0).Lfix - _
-                      ModelInfo.DesignSections(iSelect).Anchors3(0).Lfree) - _
+                Yn = CountryLookup.DesignSections(iSelect).Anchors3(0).Z - _
+                     (CountryLookup.DesignSections(iSelect).Anchors3(0).Lfix - _
+                      CountryLookup.DesignSections(iSelect).Anchors3(0).Lfree) - _
                      NumericConstants.GetDouble(60)
                 If val > Yn Then
                     Beep()
                     Throw New Exception("必须小于以前  : " & CType(Yn, String) & "(请留出空间离开基槽底(" & CType(Yn, String) & "))")
                 End If
             Else
-                Yn = ModelInfo.DesignSections(iSelect).Anchors3(0).Z - _
-                (ModelInfo.DesignSections(iSelect).Anchors3(0).Lfix + _
-                     ModelInfo.DesignSections(iSelect).Anchors3(0).Lfree) - _
+                Yn = CountryLookup.DesignSections(iSelect).Anchors3(0).Z - _
+                (CountryLookup.DesignSections(iSelect).Anchors3(0).Lfix + _
+                     CountryLookup.DesignSections(iSelect).Anchors3(0).Lfree) - _
                 NumericConstants.GetDouble(11)
 
                 If val > Yn Then
@@ -641,15 +641,15 @@ Public Class ProjectData_DS
             'that is itself a link, or the base design section since the base design section
             'is automatically linked
             Dim str As String
-            Dim ub As Int32 = ModelInfo.DesignSections.GetUpperBound(0)
+            Dim ub As Int32 = CountryLookup.DesignSections.GetUpperBound(0)
 
             Dim cur As Int32 = LinkSectionCombo.SelectedIndex 'array design sections index in combobox
 
             'array design sections cannot link to a link
-            If ModelInfo.DesignSections(cur).LinkToDesignSection = True Then
-                str = "密封墙" & cur & " - " & ModelInfo.DesignSections(cur).Name & _
-                        " 是一个链接 密封墙" & ModelInfo.DesignSections(cur).LinkIndex _
-                        & " - " & ModelInfo.DesignSections(ModelInfo.DesignSections(cur).LinkIndex).Name & _
+            If CountryLookup.DesignSections(cur).LinkToDesignSection = True Then
+                str = "密封墙" & cur & " - " & CountryLookup.DesignSections(cur).Name & _
+                        " 是一个链接 密封墙" & CountryLookup.DesignSections(cur).LinkIndex _
+                        & " - " & CountryLookup.DesignSections(CountryLookup.DesignSections(cur).LinkIndex).Name & _
                         ". 请重新选择合适的基础密封墙."
                 MsgBox(str, MsgBoxStyle.OkOnly, "设计段重新分配")
                 Throw New Exception(str)
@@ -677,16 +677,16 @@ Public Class ProjectData_DS
             'that is itself a link, or the base design section since the base design section
             'is automatically linked
             Dim str As String
-            iLast = ModelInfo.DesignSections(iSelect).LinkIndex
+            iLast = CountryLookup.DesignSections(iSelect).LinkIndex
 
-            Dim ub As Int32 = ModelInfo.DesignSections.GetUpperBound(0)
+            Dim ub As Int32 = CountryLookup.DesignSections.GetUpperBound(0)
             Dim cur As Int32 = LinkSectionCombo.SelectedIndex       'array design sections index in combobox
 
             'array design sections cannot link to a link
-            If ModelInfo.DesignSections(cur).LinkToDesignSection = True Then
-                str = "密封墙" & cur & " - " & ModelInfo.DesignSections(cur).Name & _
-                        " 是一个链接 密封墙" & ModelInfo.DesignSections(cur).LinkIndex _
-                        & " - " & ModelInfo.DesignSections(ModelInfo.DesignSections(cur).LinkIndex).Name & _
+            If CountryLookup.DesignSections(cur).LinkToDesignSection = True Then
+                str = "密封墙" & cur & " - " & CountryLookup.DesignSections(cur).Name & _
+                        " 是一个链接 密封墙" & CountryLookup.DesignSections(cur).LinkIndex _
+                        & " - " & CountryLookup.DesignSections(CountryLookup.DesignSections(cur).LinkIndex).Name & _
                         ". 请重新选择合适的基础密封墙."
                 MsgBox(str, MsgBoxStyle.OkOnly, "设计段重新分配")
                 Throw New Exception(str)

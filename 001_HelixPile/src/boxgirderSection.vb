@@ -95,13 +95,13 @@ Partial Public Class boxgirderSection
         plgs.polygonals.Add(New PolygonalSection)
         'polygonals Set for polygonal section 1
         If matType = 0 Then
-            plgs.polygonals(BinaryResources.GetInt(1)).Material.E = ModelInfo.Concrete(matId).E * ModelInfo.GeneralInfo.s
-            plgs.polygonals(BinaryResources.GetInt(1)).Material.rho = ModelInfo.Concrete(matId).g * ModelInfo.GeneralInfo.s
-            plgs.polygonals(BinaryResources.GetInt(1)).Material.G = plgs.polygonals(BinaryResources.GetInt(1)).Material.E / BinaryResources.GetDouble(11) / (BinaryResources.GetDouble(9) + ModelInfo.Concrete(matId).v)
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.E = CountryLookup.Concrete(matId).E * CountryLookup.GeneralInfo.s
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.rho = CountryLookup.Concrete(matId).g * CountryLookup.GeneralInfo.s
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.G = plgs.polygonals(BinaryResources.GetInt(1)).Material.E / BinaryResources.GetDouble(11) / (BinaryResources.GetDouble(9) + CountryLookup.Concrete(matId).v)
         Else
-            plgs.polygonals(BinaryResources.GetInt(1)).Material.E = ModelInfo.Steel(matId).E * ModelInfo.GeneralInfo.s
-            plgs.polygonals(BinaryResources.GetInt(1)).Material.rho = ModelInfo.Steel(matId).g * ModelInfo.GeneralInfo.s
-            plgs.polygonals(BinaryResources.GetInt(1)).Material.G = plgs.polygonals(BinaryResources.GetInt(1)).Material.E / BinaryResources.GetDouble(11) / (BinaryResources.GetDouble(9) + ModelInfo.Steel(matId).v)
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.E = CountryLookup.Steel(matId).E * CountryLookup.GeneralInfo.s
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.rho = CountryLookup.Steel(matId).g * CountryLookup.GeneralInfo.s
+            plgs.polygonals(BinaryResources.GetInt(1)).Material.G = plgs.polygonals(BinaryResources.GetInt(1)).Material.E / BinaryResources.GetDouble(11) / (BinaryResources.GetDouble(9) + CountryLookup.Steel(matId).v)
         End If
         'input poligon for polygonal section(i) and girder j
         Dim plg1 As New polygon(BinaryResources.GetInt(0))
@@ -235,11 +235,11 @@ Partial Public Class boxgirderSection
     Public Overrides Sub PlotDimensions(ByRef illustration As System.Windows.Forms.PictureBox, scale As Double)
         Dim dim1 As Double
         dim1 = BinaryResources.GetDouble(97) / scale
-        sectionGraphics.drawVertDim(-TopWidth / BinaryResources.GetDouble(11), -H / BinaryResources.GetDouble(11), -TopWidth / BinaryResources.GetDouble(11), H / BinaryResources.GetDouble(11), "H=" & H & ModelInfo.GeneralInfo.pan, -dim1, scale)
+        sectionGraphics.drawVertDim(-TopWidth / BinaryResources.GetDouble(11), -H / BinaryResources.GetDouble(11), -TopWidth / BinaryResources.GetDouble(11), H / BinaryResources.GetDouble(11), "H=" & H & CountryLookup.GeneralInfo.pan, -dim1, scale)
         ''determine dimension positions
-        sectionGraphics.drawHorDim(-TopWidth / BinaryResources.GetDouble(11), H / BinaryResources.GetDouble(11), TopWidth / BinaryResources.GetDouble(11), H / BinaryResources.GetDouble(11), "w1=" & TopWidth & ModelInfo.GeneralInfo.pan, dim1, scale)
+        sectionGraphics.drawHorDim(-TopWidth / BinaryResources.GetDouble(11), H / BinaryResources.GetDouble(11), TopWidth / BinaryResources.GetDouble(11), H / BinaryResources.GetDouble(11), "w1=" & TopWidth & CountryLookup.GeneralInfo.pan, dim1, scale)
         ''determine dimension positions
-        sectionGraphics.drawHorDim(-BottomWidth / BinaryResources.GetDouble(11), -H / BinaryResources.GetDouble(11), BottomWidth / BinaryResources.GetDouble(11), -H / BinaryResources.GetDouble(11), "w0=" & BottomWidth & ModelInfo.GeneralInfo.pan, -dim1, scale)
+        sectionGraphics.drawHorDim(-BottomWidth / BinaryResources.GetDouble(11), -H / BinaryResources.GetDouble(11), BottomWidth / BinaryResources.GetDouble(11), -H / BinaryResources.GetDouble(11), "w0=" & BottomWidth & CountryLookup.GeneralInfo.pan, -dim1, scale)
     End Sub
 
     Public Overrides Function getH()

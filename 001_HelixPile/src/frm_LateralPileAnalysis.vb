@@ -6,9 +6,9 @@ Public Class FRM_LateralPileAnalysis
         ' This call is required by the designer.
         InitializeComponent()
         UpdatePYpileData(DesignSections(nDES).Stages(iST).d.cc)
-        DxValueColumn.HeaderText = DxValueColumn.HeaderText & "" & ModelInfo.GeneralInfo.d & ""
-        PyDColumn.HeaderText = PyDColumn.HeaderText & "" & ModelInfo.GeneralInfo.pan & ""
-        DxReportLabel2.Text = ModelInfo.GeneralInfo.d
+        DxValueColumn.HeaderText = DxValueColumn.HeaderText & "" & CountryLookup.GeneralInfo.d & ""
+        PyDColumn.HeaderText = PyDColumn.HeaderText & "" & CountryLookup.GeneralInfo.pan & ""
+        DxReportLabel2.Text = CountryLookup.GeneralInfo.d
         Me.ShowDialog()
         If GetValues Then
             If ApplyToAllSectionsCheck2.Checked Then

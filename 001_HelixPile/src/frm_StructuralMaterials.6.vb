@@ -30,10 +30,10 @@ Partial Public Class FRM_StructuralMaterials
         _concreteMaterials(indsD).CompressiveStrength = inp_FC
         If Me.ConcreteStandardBox.SelectedIndex = 3 And Pre_FC <> inp_FC Then
             If MsgBox("If you want to change the Modulus of Elasticity to the recommended one acording to ACI318, " & Me.ConcreteStandardBox.SelectedItem.ToString & ", click Yes", MsgBoxStyle.YesNo, TextDecoder.Decode("", 62953)) = vbYes Then
-                If ModelInfo.DesignSections(0).d.UnitSystem = eUnitSystem.Kg_cm Then
+                If CountryLookup.DesignSections(0).d.UnitSystem = eUnitSystem.Kg_cm Then
                     _concreteMaterials(indsD).ElasticModulus = Math.Round(MaterialRoutines.ConcreteE(_concreteMaterials(indsD).CompressiveStrength), 0)
                 End If
-                If ModelInfo.DesignSections(0).d.UnitSystem >= eUnitSystem.Ton_m Then
+                If CountryLookup.DesignSections(0).d.UnitSystem >= eUnitSystem.Ton_m Then
                     _concreteMaterials(indsD).ElasticModulus = Math.Round(MaterialRoutines.ConcreteE(_concreteMaterials(indsD).CompressiveStrength * BinaryResources.GetDouble(3395)) / BinaryResources.GetDouble(3395), 0)
                 End If
             End If
@@ -209,7 +209,7 @@ Partial Public Class FRM_StructuralMaterials
             Fc_OBJ = Me.RebarList.SelectedIndex
             ind = Me.ConcreteUnits.SelectedIndex
             ind = Math.Max(ind, 0)
-            MaterialRoutines.ReinforcementMaterials_GetFromDataBase(tmpM, ind, ModelInfo.Project3D.GeneralInfo, _rebarMaterials(Fc_OBJ))
+            MaterialRoutines.ReinforcementMaterials_GetFromDataBase(tmpM, ind, CountryLookup.Project3D.GeneralInfo, _rebarMaterials(Fc_OBJ))
         Catch ex As Exception
 
         End Try
@@ -232,7 +232,7 @@ Partial Public Class FRM_StructuralMaterials
             Fc_OBJ = Me.ConcreteList.SelectedIndex
             ind = Me.ConcreteStandardBox.SelectedIndex
             ind = Math.Max(ind, 0)
-            MaterialRoutines.ConcreteMaterials_GetFromDataBase(tmpM, ind, ModelInfo.Project3D.GeneralInfo, _concreteMaterials(Fc_OBJ))
+            MaterialRoutines.ConcreteMaterials_GetFromDataBase(tmpM, ind, CountryLookup.Project3D.GeneralInfo, _concreteMaterials(Fc_OBJ))
         Catch ex As Exception
 
         End Try
@@ -264,7 +264,7 @@ Partial Public Class FRM_StructuralMaterials
         Try
             tmpM = Me.ConcreteGradeBox.Text
             With Me.ConcreteStandardBox
-                good = MaterialRoutines.ConcreteMaterials_GetFromDataBase(tmpM, .SelectedIndex, ModelInfo.Project3D.GeneralInfo, aMat)
+                good = MaterialRoutines.ConcreteMaterials_GetFromDataBase(tmpM, .SelectedIndex, CountryLookup.Project3D.GeneralInfo, aMat)
             End With
         Catch ex As Exception
             MsgBox(ex.ToString, TextDecoder.Decode("", 59048))

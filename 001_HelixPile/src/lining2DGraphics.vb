@@ -44,14 +44,14 @@ Public Class lining2DGraphics
                 tempH = Math.Max(beam.SteelSection.D, baseWidth)
                 tempB = beam.SteelSection.tw
                 Dim tempy As Double = Me.height / 2 / scaleX - tempH / 2
-                drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2, beam.SteelSection.bf / 2, tempH / 2 + tempy * NumericConstants.phq(234), tempH / 2 + tempy * NumericConstants.phq(234), Math.Round(beam.SteelSection.bf, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
+                drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2, beam.SteelSection.bf / 2, tempH / 2 + tempy * NumericConstants.phq(234), tempH / 2 + tempy * NumericConstants.phq(234), Math.Round(beam.SteelSection.bf, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
                 If baseWidth > 0 Then
-                    drawHorizontalDimensions(pen, -baseWidth / 2, baseWidth / 2, tempH / 2 + tempy * NumericConstants.phq(17), tempH / 2 + tempy * NumericConstants.phq(17), Math.Round(baseWidth, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
+                    drawHorizontalDimensions(pen, -baseWidth / 2, baseWidth / 2, tempH / 2 + tempy * NumericConstants.phq(17), tempH / 2 + tempy * NumericConstants.phq(17), Math.Round(baseWidth, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
                 End If
-                drawHorizontalDimensions(pen, beam.SteelSection.bf / 2, tempB / 2, tempH / 2 + tempy * NumericConstants.phq(1), tempH / 2 + tempy * NumericConstants.phq(1), Math.Round((beam.SteelSection.bf - tempB) / 2, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
-                drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2, -tempB / 2, tempH / 2 + tempy * NumericConstants.phq(1), tempH / 2 + tempy * NumericConstants.phq(1), Math.Round((beam.SteelSection.bf - tempB) / 2, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
+                drawHorizontalDimensions(pen, beam.SteelSection.bf / 2, tempB / 2, tempH / 2 + tempy * NumericConstants.phq(1), tempH / 2 + tempy * NumericConstants.phq(1), Math.Round((beam.SteelSection.bf - tempB) / 2, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
+                drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2, -tempB / 2, tempH / 2 + tempy * NumericConstants.phq(1), tempH / 2 + tempy * NumericConstants.phq(1), Math.Round((beam.SteelSection.bf - tempB) / 2, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
                 Dim tempx As Double = Me.width / 2 / scaleX - Math.Max(baseWidth, beam.SteelSection.bf) / 2
-                drawVerticalDimensions(pen, Math.Max(baseWidth, beam.SteelSection.bf) / 2 + tempx * NumericConstants.phq(17), Math.Max(baseWidth, beam.SteelSection.bf) / 2 + tempx * NumericConstants.phq(17), -beam.SteelSection.D / 2, beam.SteelSection.D / 2, Math.Round(beam.SteelSection.D, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
+                drawVerticalDimensions(pen, Math.Max(baseWidth, beam.SteelSection.bf) / 2 + tempx * NumericConstants.phq(17), Math.Max(baseWidth, beam.SteelSection.bf) / 2 + tempx * NumericConstants.phq(17), -beam.SteelSection.D / 2, beam.SteelSection.D / 2, Math.Round(beam.SteelSection.D, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
             End If
 
         ElseIf beam.SteelSection.Type = 1 Then
@@ -59,27 +59,27 @@ Public Class lining2DGraphics
             Dim tempD As Double = Math.Max(tempH, baseWidth)
             tempB = beam.SteelSection.tP
             Dim tempy As Double = Me.height / 2 / scaleX - tempD / 2
-            drawHorizontalDimensions(pen, -tempH / 2, tempH / 2, tempD / 2 + tempy * NumericConstants.phq(234), tempD / 2 + tempy * NumericConstants.phq(234), Math.Round(tempH, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
+            drawHorizontalDimensions(pen, -tempH / 2, tempH / 2, tempD / 2 + tempy * NumericConstants.phq(234), tempD / 2 + tempy * NumericConstants.phq(234), Math.Round(tempH, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
             If baseWidth > 0 Then
-                drawHorizontalDimensions(pen, -baseWidth / 2, baseWidth / 2, tempD / 2 + tempy * NumericConstants.phq(17), tempD / 2 + tempy * NumericConstants.phq(17), Math.Round(baseWidth, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
+                drawHorizontalDimensions(pen, -baseWidth / 2, baseWidth / 2, tempD / 2 + tempy * NumericConstants.phq(17), tempD / 2 + tempy * NumericConstants.phq(17), Math.Round(baseWidth, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
             End If
-            drawHorizontalDimensions(pen, tempH / 2 - tempB, tempH / 2, tempD / 2 + tempy * NumericConstants.phq(1), tempD / 2 + tempy * NumericConstants.phq(1), Math.Round(tempB, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
-            drawHorizontalDimensions(pen, -tempH / 2 + tempB, -tempH / 2, tempD / 2 + tempy * NumericConstants.phq(1), tempD / 2 + tempy * NumericConstants.phq(1), Math.Round(tempB, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
-            drawHorizontalDimensions(pen, -tempH / 2 + tempB, +tempH / 2 - tempB, tempD / 2 + tempy * NumericConstants.phq(1), tempD / 2 + tempy * NumericConstants.phq(1), Math.Round(tempH - 2 * tempB, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
+            drawHorizontalDimensions(pen, tempH / 2 - tempB, tempH / 2, tempD / 2 + tempy * NumericConstants.phq(1), tempD / 2 + tempy * NumericConstants.phq(1), Math.Round(tempB, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
+            drawHorizontalDimensions(pen, -tempH / 2 + tempB, -tempH / 2, tempD / 2 + tempy * NumericConstants.phq(1), tempD / 2 + tempy * NumericConstants.phq(1), Math.Round(tempB, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
+            drawHorizontalDimensions(pen, -tempH / 2 + tempB, +tempH / 2 - tempB, tempD / 2 + tempy * NumericConstants.phq(1), tempD / 2 + tempy * NumericConstants.phq(1), Math.Round(tempH - 2 * tempB, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
         ElseIf beam.SteelSection.Type = 2 Then
             If beam.SteelSection.Rotation = 0 Then
                 tempH = Math.Max(beam.SteelSection.D, baseWidth)
                 tempB = beam.SteelSection.tP
                 Dim tempy As Double = Me.height / 2 / scaleX - tempH / 2
-                drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2, beam.SteelSection.bf / 2, tempH / 2 + tempy * NumericConstants.phq(234), tempH / 2 + tempy * NumericConstants.phq(234), Math.Round(beam.SteelSection.bf, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
+                drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2, beam.SteelSection.bf / 2, tempH / 2 + tempy * NumericConstants.phq(234), tempH / 2 + tempy * NumericConstants.phq(234), Math.Round(beam.SteelSection.bf, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
                 If baseWidth > 0 Then
-                    drawHorizontalDimensions(pen, -baseWidth / 2, baseWidth / 2, tempH / 2 + tempy * NumericConstants.phq(17), tempH / 2 + tempy * NumericConstants.phq(17), Math.Round(baseWidth, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
+                    drawHorizontalDimensions(pen, -baseWidth / 2, baseWidth / 2, tempH / 2 + tempy * NumericConstants.phq(17), tempH / 2 + tempy * NumericConstants.phq(17), Math.Round(baseWidth, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
                 End If
-                drawHorizontalDimensions(pen, beam.SteelSection.bf / 2 - tempB, beam.SteelSection.bf / 2, tempH / 2 + tempy * NumericConstants.phq(1), tempH / 2 + tempy * NumericConstants.phq(1), Math.Round(tempB, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
-                drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2 + tempB, -beam.SteelSection.bf / 2, tempH / 2 + tempy * NumericConstants.phq(1), tempH / 2 + tempy * NumericConstants.phq(1), Math.Round(tempB, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
-                drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2 + tempB, +beam.SteelSection.bf / 2 - tempB, tempH / 2 + tempy * NumericConstants.phq(1), tempH / 2 + tempy * NumericConstants.phq(1), Math.Round(beam.SteelSection.bf - 2 * tempB, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
+                drawHorizontalDimensions(pen, beam.SteelSection.bf / 2 - tempB, beam.SteelSection.bf / 2, tempH / 2 + tempy * NumericConstants.phq(1), tempH / 2 + tempy * NumericConstants.phq(1), Math.Round(tempB, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
+                drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2 + tempB, -beam.SteelSection.bf / 2, tempH / 2 + tempy * NumericConstants.phq(1), tempH / 2 + tempy * NumericConstants.phq(1), Math.Round(tempB, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
+                drawHorizontalDimensions(pen, -beam.SteelSection.bf / 2 + tempB, +beam.SteelSection.bf / 2 - tempB, tempH / 2 + tempy * NumericConstants.phq(1), tempH / 2 + tempy * NumericConstants.phq(1), Math.Round(beam.SteelSection.bf - 2 * tempB, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
                 Dim tempx As Double = Me.width / 2 / scaleX - Math.Max(baseWidth, beam.SteelSection.bf) / 2
-                drawVerticalDimensions(pen, Math.Max(baseWidth, beam.SteelSection.bf) / 2 + tempx * NumericConstants.phq(17), Math.Max(baseWidth, beam.SteelSection.bf) / 2 + tempx * NumericConstants.phq(17), -beam.SteelSection.D / 2, beam.SteelSection.D / 2, Math.Round(beam.SteelSection.D, 2) & ModelInfo.Project3D.GeneralInfo.d, scaleX, scaleY)
+                drawVerticalDimensions(pen, Math.Max(baseWidth, beam.SteelSection.bf) / 2 + tempx * NumericConstants.phq(17), Math.Max(baseWidth, beam.SteelSection.bf) / 2 + tempx * NumericConstants.phq(17), -beam.SteelSection.D / 2, beam.SteelSection.D / 2, Math.Round(beam.SteelSection.D, 2) & CountryLookup.Project3D.GeneralInfo.d, scaleX, scaleY)
             End If
         End If
     End Sub
