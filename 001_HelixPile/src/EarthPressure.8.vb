@@ -16,10 +16,10 @@ Friend Module EarthPressure
         Dim fi_d As Double = wallFrictionAngle
         Dim beta As Double = BinaryResources.GetDouble(BaseAngle) - wallAngle
         If inRadians = False Then
-            phi = GeometryHelpers.RAD(phiAngle)
-            textAngle = GeometryHelpers.RAD(textAngle)
-            fi_d = GeometryHelpers.RAD(fi_d)
-            beta = BinaryResources.GetDouble(BaseAngle) - GeometryHelpers.RAD(wallAngle)
+            phi = GeometryHelpers.ToRadians(phiAngle)
+            textAngle = GeometryHelpers.ToRadians(textAngle)
+            fi_d = GeometryHelpers.ToRadians(fi_d)
+            beta = BinaryResources.GetDouble(BaseAngle) - GeometryHelpers.ToRadians(wallAngle)
         End If
         Dim halfFactor As Double = CDbl(BinaryResources.GetDouble(Seventeen))
         Dim E_act As Double

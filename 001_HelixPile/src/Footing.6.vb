@@ -197,10 +197,10 @@ Partial Module MOD_Footings
             BP1.x = MyW.x
             BP1.y = MyW.RES.y
             Dim Beffect As Double
-            Call SetCloserSideToWallLine(BP1.x, BP1.y, RAD(DS.AngleFromY + 90), CloserL, CloserR, Beffect)
+            Call SetCloserSideToWallLine(BP1.x, BP1.y, ToRadians(DS.AngleFromY + 90), CloserL, CloserR, Beffect)
             Dim T1, T2 As Double
             Dim LfootPerpDistance, LFTLength, LrT As Double
-            T1 = FindDiststanceToWallLine(BP1.x, BP1.y, RAD(DS.AngleFromY + 90), CloserL, CloserR)
+            T1 = FindDiststanceToWallLine(BP1.x, BP1.y, ToRadians(DS.AngleFromY + 90), CloserL, CloserR)
             T2 = Math.Sqrt((CloserL.x - CloserR.x) ^ 2 + (CloserL.y - CloserR.y) ^ 2)
             LfootPerpDistance = T1
             ' The load spreads along the wall over the near side length plus the perpendicular
@@ -294,7 +294,7 @@ Partial Module MOD_Footings
             FX = {x + Bx / 2, x - Bx / 2, x - Bx / 2, x + Bx / 2}
             FY = {y - By / 2, y - By / 2, y + By / 2, y + By / 2}
             If (THETA <> 0) Then
-                Call Mod_Math.Rotate_CoordinatesMult(FX, FY, x, y, THETA * Math.PI / 180)
+                Call GeometryHelpers.Rotate_CoordinatesMult(FX, FY, x, y, THETA * Math.PI / 180)
 
             End If
 
@@ -316,7 +316,7 @@ Partial Module MOD_Footings
             Pc.y = yp
 
             For I = 0 To 3
-                N1(I) = Mod_Math.FindDistance_ProjectionPointofpointinline_to_point(Pc, THETAwallRAD, N(I))
+                N1(I) = GeometryHelpers.FindDistance_ProjectionPointofpointinline_to_point(Pc, THETAwallRAD, N(I))
             Next I
             Dim Dmin As Double
             Dim I6 As Integer
@@ -354,7 +354,7 @@ Partial Module MOD_Footings
             Dim PiT As New sNodeCl '  Pi
             Pi.x = 0.5 * (P1.x + P2.x)
             Pi.y = 0.5 * (P1.y + P2.y)
-            Call Mod_Math.FindProjectionPointToLine(xp, yp, THETAwallRAD, Pi.x, Pi.y, PiT.x, PiT.y)
+            Call GeometryHelpers.FindProjectionPointToLine(xp, yp, THETAwallRAD, Pi.x, Pi.y, PiT.x, PiT.y)
             Return PiT
         End Function
         Public Function FindDiststanceToWallLine(ByRef xp As Double, ByRef yp As Double, ByRef THETAwallRAD As Double, ByRef P1 As sNodeCl, ByRef P2 As sNodeCl) As Double
@@ -365,7 +365,7 @@ Partial Module MOD_Footings
 
             Pi.x = 0.5 * (P1.x + P2.x)
             Pi.y = 0.5 * (P1.y + P2.y)
-            Return Mod_Math.FindDistance_ProjectionPointofpointinline_to_point(Pc, THETAwallRAD, Pi)
+            Return GeometryHelpers.FindDistance_ProjectionPointofpointinline_to_point(Pc, THETAwallRAD, Pi)
         End Function
 
         Public Function CIRIA_Pn_Footing(ByRef qL As Double, ByRef x1 As Double, ByRef z1 As Double, ByRef a1 As Double, ByRef cd1 As Double, ByRef FRrad As Double) As Double
@@ -445,7 +445,7 @@ Partial Module MOD_Footings
         ''' Rotation about the origin must come before the shift to the footing's global position.
         ''' </summary>
         Public Sub SetCoordinatesX1Y1toGlobal(ByRef x1 As Double, ByRef y1 As Double)
-            Rotate_Coordinates(x1, y1, 0, 0, RAD(THETA))
+            Rotate_Coordinates(x1, y1, 0, 0, ToRadians(THETA))
             x1 = x1 + (x + xg)
             y1 = y1 + (y + yg)
         End Sub
@@ -524,7 +524,7 @@ Partial Module MOD_Footings
                 Call DET.SetFromConcreteSection(CSP1, 0.0, True, False, True, 0, CSP1.IsBeam, 1, Concrete, RebarSteel, Project3D.GeneralInfo)
                 ' The outline and rebars take the same angle in radians, 90 deg - R1; the steel
                 ' beams receive R1 in degrees.
-                Call DET.DrawRotatedPlan(g, Xo, Yo, MyG.ScaleX, MyI.ConvDX, RAD(90 - localROT - FootingTHETA), MyG, MyPileX, MyPileY, DET.GRP)
+                Call DET.DrawRotatedPlan(g, Xo, Yo, MyG.ScaleX, MyI.ConvDX, ToRadians(90 - localROT - FootingTHETA), MyG, MyPileX, MyPileY, DET.GRP)
                 Call DET.DrawPositionedRebarsRotated(g, DET.MyRB, False, x1, Y1, MyG.ScaleX, SCALE, -R1 * Math.PI / 180 + Math.PI / 2, Color.Black)
 
                 Call DET.DrawPositionedSteelBeamsRotated(g, CSP1.SteelBMS, False, x1, Y1, MyG.ScaleX, SCALE, R1, Project3D.GeneralInfo)

@@ -150,7 +150,7 @@ Partial Friend Module FootingModule
                 End If
             End If
             If AC2grids AndAlso X6 IsNot Nothing Then
-                Rotate_CoordinatesMult(X6, Y6, 0, 0, RAD(THETA))
+                Rotate_CoordinatesMult(X6, Y6, 0, 0, ToRadians(THETA))
                 Move_Coordinates(X6, Y6, CenterX, CenterY)
             End If
         End Sub
@@ -193,7 +193,7 @@ Partial Friend Module FootingModule
             GetLoadGroupPlanCoordianate.X = lg3.X
             GetLoadGroupPlanCoordianate.Y = lg3.Y
             If THETA <> 0 Then
-                Rotate_Coordinates(GetLoadGroupPlanCoordianate.X, GetLoadGroupPlanCoordianate.Y, 0, 0, RAD(THETA))
+                Rotate_Coordinates(GetLoadGroupPlanCoordianate.X, GetLoadGroupPlanCoordianate.Y, 0, 0, ToRadians(THETA))
             End If
             GetLoadGroupPlanCoordianate.X += CenterX
             GetLoadGroupPlanCoordianate.Y += CenterY
@@ -347,7 +347,7 @@ Partial Friend Module FootingModule
             Dim p7_ As New NodeTools.Node(False)
             p7_.X = CenterX
             p7_.Y = CenterY
-            Dim a8 As Double = RAD(AC0)
+            Dim a8 As Double = ToRadians(AC0)
             ResultSet1 = ReturnListOfInterectionsAlongLinePath(p7_, a8)
             If ResultSet1.Count() = 0 Then Return Nothing
             If ResultSet1.Count() = 1 Then
@@ -369,7 +369,7 @@ Partial Friend Module FootingModule
             ResultSet2 = New List(Of SlabReinforcement.SlabPoint)
             ResultSet2.Add(ResultSet1(m1).Clone())
             ResultSet2.Add(ResultSet1(n1).Clone())
-            a8 = RAD(AC0)
+            a8 = ToRadians(AC0)
             Dim ResultSet3 As New List(Of SlabReinforcement.SlabPoint)
             ResultSet3.Add(ResultSet1(m1).Clone())
             ResultSet3.Add(ResultSet1(n1).Clone)

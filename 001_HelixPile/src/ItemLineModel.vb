@@ -1422,7 +1422,7 @@ Module ItemLineModel
                     MyNewBolt.Lfree = dLFree
                     Dim Rat As Double = i / DIr1
                     MyNewBolt.DIR = dstPoint1 + (dedPoint1 * Rat - dstPoint1 * Rat)
-                    If MyNewBolt.DIR.Z < 0 And Math.Round(Math.Sin(Math.Round(RAD(dangl), 3) >= 0)) Then MyNewBolt.DIR = MyNewBolt.DIR * BinaryResources.GetDouble(3)
+                    If MyNewBolt.DIR.Z < 0 And Math.Round(Math.Sin(Math.Round(ToRadians(dangl), 3) >= 0)) Then MyNewBolt.DIR = MyNewBolt.DIR * BinaryResources.GetDouble(3)
                     MyNewBolt.X_END = MyNewBolt.GetEndNodeFromDirectionVector(BinaryResources.GetDouble(3))
                     MyNewBolt.DrawNodes = New SlabReinforcement.SlabPoint(2) {}
                     MyNewBolt.DrawNodes(0) = New SlabReinforcement.SlabPoint(MyNewBolt.X_START.X, MyNewBolt.X_START.Y, MyNewBolt.X_START.Y)
@@ -1445,7 +1445,7 @@ Module ItemLineModel
             Dim NewBoltList As New List(Of AnchorModule2.Anchor)
 
             For Each iTB In template_TB_exc.Segments
-                Dim iA As Double = RAD(iTB.Angle + BinaryResources.GetDouble(90))
+                Dim iA As Double = ToRadians(iTB.Angle + BinaryResources.GetDouble(90))
                 Dim stPoint1 As New SlabReinforcement.SlabPoint
                 Dim stIndex1 As Integer = -1
                 Dim edIndex1 As Integer = -1

@@ -508,7 +508,7 @@ Module LinearLoadModule
             y_out(1) = Me.EndY
 
             Move_Coordinates(x_out, y_out, FT.CenterX, FT.CenterY)
-            Rotate_CoordinatesMult(x_out, y_out, FT.CenterX, FT.CenterY, RAD(FT.THETA))
+            Rotate_CoordinatesMult(x_out, y_out, FT.CenterX, FT.CenterY, ToRadians(FT.THETA))
 
         End Sub
 

@@ -116,7 +116,7 @@ Partial Module LoadTestHelpers
                 If currentSoil.Name.ToLower().Contains("clay") Or currentSoil.Description.Contains("r_d") Then
                     newLayer.OCR = 2.0
                 End If
-                currentSoil.KoNormallyConsolidated = 1.0 - Math.Sin(GeometryHelpers.RAD(currentSoil.FrictionAngle))
+                currentSoil.KoNormallyConsolidated = 1.0 - Math.Sin(GeometryHelpers.ToRadians(currentSoil.FrictionAngle))
                 newLayer.Ko = EarthPressure.Ko_nOCR(currentSoil, newLayer.OCR)
 
                 newBoring.Layers.Add(newLayer)

@@ -327,7 +327,7 @@ Module MOD_DCP
                 LamN10(i) = SPA.Lamda_Ave(MySL.SoilType)
                 ' Unit bearing per sample = soil-type factor × N10 × SPA.Lamda.
                 Ed(i) = LamN10(i) * N10(i) * SPA.Lamda
-                MyXL.Add_ThreeParameterMultiply("q", "depth." & Math.Round(DEP(i), 3), Mod_Math.GREEK_Lamda, "soil", "N", "SPT", Mod_Math.GREEK_Lamda, "", Math.Round(LamN10(i), 3), Math.Round(N10(i), 3), Math.Round(SPA.Lamda, 4), Math.Round(Ed(i), 3), Project3D.GeneralInfo.UnitS)
+                MyXL.Add_ThreeParameterMultiply("q", "depth." & Math.Round(DEP(i), 3), GeometryHelpers.GREEK_Lamda, "soil", "N", "SPT", GeometryHelpers.GREEK_Lamda, "", Math.Round(LamN10(i), 3), Math.Round(N10(i), 3), Math.Round(SPA.Lamda, 4), Math.Round(Ed(i), 3), Project3D.GeneralInfo.UnitS)
 
                 ' The user's cap replaces the estimate only when it is lower.
                 If SPA.UseQmax(MySL.SoilType) = True Then

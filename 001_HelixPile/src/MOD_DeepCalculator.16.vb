@@ -100,7 +100,7 @@ UsePoulus:
                 Dim ABW(1) As String
                 Dim ACZ(1) As String
                 Dim ACY(1) As String
-                ABX(0) = Mod_Math.GREEK_PI : ABX(1) = GREEK_DELTA_CAP : ABW(1) = "r" : ACZ(1) = "4"
+                ABX(0) = GeometryHelpers.GREEK_PI : ABX(1) = GREEK_DELTA_CAP : ABW(1) = "r" : ACZ(1) = "4"
                 .Add_FractionGeneric("Produced surcharge q", "h", AK2, AY, AW, AK1, ACY, ABX, ABW, ACZ, Math.Round(TEMPresult, 3), MyI.UnitS)
             End With
             GoTo EndSub

@@ -153,9 +153,9 @@ Partial Module MOD_DeepCalculator
 
                 Dim sidePointIndex, firstIndex As Integer
                 Dim xVertical, zVertical As Double
-                Dim NODE3A As Mod_Math.NODE
+                Dim NODE3A As GeometryHelpers.NODE
                 Dim Vpath() As MODgraphs.Dpoint
-                Dim SI As List(Of Mod_Math.NODE)
+                Dim SI As List(Of GeometryHelpers.NODE)
                 Dim iP As Integer
                 ' The walk goes from the lowest wall projection upward. Each path point loads the
                 ' wall between its own projection and the previous one.
@@ -163,7 +163,7 @@ Partial Module MOD_DeepCalculator
                     i2 = xInt.GetUpperBound(0)
                     ' When the spread line from the wall bottom hits the strip path, loading
                     ' starts at EL(UBE) with the load interpolated at xVertical.
-                    If Mod_Math.Path_Vector_Intesect(xInt, zInt, xVertical, zVertical, -THETArad, x, EL(UBE)) Then
+                    If GeometryHelpers.Path_Vector_Intesect(xInt, zInt, xVertical, zVertical, -THETArad, x, EL(UBE)) Then
                         firstIndex = 0
                         For i = 0 To i2
                             If xInt(i) >= xVertical Then
@@ -204,7 +204,7 @@ Partial Module MOD_DeepCalculator
                                 Vpath(i).X = xInt(i)
                                 Vpath(i).Y = zInt(i)
                             Next
-                            SI = Mod_Math.VectorSurfaceLineIntersect(NODE3A, Math.PI - THETArad, Vpath, False)
+                            SI = GeometryHelpers.VectorSurfaceLineIntersect(NODE3A, Math.PI - THETArad, Vpath, False)
                             If SI.Count > 0 Then
                                 tempJindex = UBE
                                 tempxintJ = S1.Qz(0, MyN) * LF + LF * (S1.Qz(1, MyN) - S1.Qz(0, MyN)) * (SI(0).X - S1.x(0)) / (S1.x(1) - S1.x(0))
@@ -233,7 +233,7 @@ Partial Module MOD_DeepCalculator
                     ' The right side mirrors the left, walking the path points from i1 down to
                     ' index 0.
                     i2 = xInt.GetUpperBound(0)
-                    If Mod_Math.Path_Vector_Intesect(xInt, zInt, xVertical, zVertical, -THETArad, x, EL(UBE)) Then
+                    If GeometryHelpers.Path_Vector_Intesect(xInt, zInt, xVertical, zVertical, -THETArad, x, EL(UBE)) Then
                         firstIndex = 0
                         For i = 0 To i2
                             If xInt(i) >= xVertical Then
@@ -270,7 +270,7 @@ Partial Module MOD_DeepCalculator
                                 Vpath(i).X = xInt(i)
                                 Vpath(i).Y = zInt(i)
                             Next
-                            SI = Mod_Math.VectorSurfaceLineIntersect(NODE3A, THETArad, Vpath, True)
+                            SI = GeometryHelpers.VectorSurfaceLineIntersect(NODE3A, THETArad, Vpath, True)
                             If SI.Count > 0 Then
                                 tempJindex = UBE
                                 tempxintJ = S1.Qz(0, MyN) * LF + LF * (S1.Qz(1, MyN) - S1.Qz(0, MyN)) * (SI(0).X - S1.x(0)) / (S1.x(1) - S1.x(0))

@@ -122,7 +122,7 @@ SKKIPPPM3:
                     ' within about 1.8 degrees: cos 1.8° = 0.99951 rounds to 1.000. A result
                     ' of 0 (perpendicular) holds only within about 0.03 degrees of 90. Every
                     ' other angle goes to the numerical integration at 162.
-                    If Abs(Round(Cos(Mod_Math.RAD(F.THETA) - THETArad), 3)) = 1 Then
+                    If Abs(Round(Cos(GeometryHelpers.ToRadians(F.THETA) - THETArad), 3)) = 1 Then
                         If F.IsSurface Then
                             ' If the closed-form rectangle solution throws, this footing adds
                             ' 0.
@@ -144,7 +144,7 @@ SKKIPPPM3:
 
                             End If
                         End If
-                    ElseIf Abs(Round(Cos(Mod_Math.RAD(F.THETA) - THETArad), 3)) = 0 Then
+                    ElseIf Abs(Round(Cos(GeometryHelpers.ToRadians(F.THETA) - THETArad), 3)) = 0 Then
                         Dim ttT As Double = THETArad * 180 / PI
                         Dim tempF As New Footing(False)
                         F.Copy(tempF, True, False)
@@ -155,7 +155,7 @@ SKKIPPPM3:
                         ' The footing centre is moved into a frame with its origin at (X, Y),
                         ' turned by ttT. The rectangle solution at 140 and 154 is then
                         ' evaluated at the local point (0, 0, Z).
-                        Mod_Math.TransformCoordinatesXref(CoordinatesXPlural, CoordinatesYPlural, X, Y, ttT, True)
+                        GeometryHelpers.TransformCoordinatesXref(CoordinatesXPlural, CoordinatesYPlural, X, Y, ttT, True)
                         tempF.X = CoordinatesXPlural(0)
                         tempF.Y = CoordinatesYPlural(0)
                         ' The footing's own rotation is increased by the same angle, so the
@@ -172,7 +172,7 @@ SKKIPPPM3:
                             Dim XXX9(0) As Double, YYY9(0) As Double
                             XXX9(0) = F.X
                             YYY9(0) = F.Y
-                            Mod_Math.TransformCoordinatesXref(XXX9, YYY9, X, Y, ttT, False)
+                            GeometryHelpers.TransformCoordinatesXref(XXX9, YYY9, X, Y, ttT, False)
                             L = ModMain.Y_Surface(MyN1, XXX9(0), ST)
                             If F.z > L Then
                                 tempQ = 0
@@ -206,7 +206,7 @@ ffffffffff:
                 If F.Vx(tempMyN) <> 0 Or F.Vy(tempMyN) <> 0 Then
                     'horizontal load X,Y
                     Dim Pplanx, Pplany As Double
-                    Dim qqqAlfa As Double = Mod_Math.RAD(F.THETA)
+                    Dim qqqAlfa As Double = GeometryHelpers.ToRadians(F.THETA)
                     Pplanx = F.Vx(tempMyN) * MyLF * Cos(qqqAlfa)
                     Pplany = F.Vy(tempMyN) * MyLF * Sin(qqqAlfa)
                     Dim zSS As Double
@@ -270,10 +270,10 @@ ffffffffff:
                 ' footing's plan rotation.
                 If F.THETA <> 0 Then
                     tempALFA = F.THETA * Math.PI / 180
-                    Mod_Math.Rotate_CoordinatesMult(CoorX, CoorY, F.x, F.y, tempALFA)
+                    GeometryHelpers.Rotate_CoordinatesMult(CoorX, CoorY, F.x, F.y, tempALFA)
                 End If
                 Dim XCR As Double()
-                If Mod_Math.Inter_ClosedPath_MultiYatX(CoorX, CoorY, XCR, X, Not (Y = 0)) Then
+                If GeometryHelpers.Inter_ClosedPath_MultiYatX(CoorX, CoorY, XCR, X, Not (Y = 0)) Then
                     'and stress
 
                     If Y <= Math.Max(XCR(0), XCR(XCR.GetUpperBound(0))) And Y >= Math.Min(XCR(0), XCR(XCR.GetUpperBound(0))) Then

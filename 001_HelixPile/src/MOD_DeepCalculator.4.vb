@@ -1,5 +1,5 @@
 Imports HelixPile.Citations
-Imports HelixPile.Mod_Math
+Imports HelixPile.GeometryHelpers
 
 Imports Microsoft.Office.Interop
 Imports Microsoft.Office.Interop.Word
@@ -163,9 +163,9 @@ Partial Module MOD_DeepCalculator
                     'output right side
                     If Not MyW.SvR(i, MyN) = 0.0 Then
                         MyXML.Add_SimpleText("Sample vertical effective stress calculation on right wall side at El. " & Math.Round(MyW.RES.EL(i), 3) & " " & DS.ProjectInfo.UnitL)
-                        MyXML.Add_SimpleEqual("Total vertical stress on right side " & Mod_Math.GREEK_Sigma, "v.total.R", Math.Round(MyW.SvTR(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_SimpleEqual("Total vertical stress on right side " & GeometryHelpers.GREEK_Sigma, "v.total.R", Math.Round(MyW.SvTR(i, MyN), 3), DS.ProjectInfo.UnitS)
                         MyXML.Add_SimpleEqual("Water pressure on right side at point u", "water.R", Math.Round(MyW.WpresR(i, MyN), 3), DS.ProjectInfo.UnitS)
-                        MyXML.Add_TwoParameterSubtract(Mod_Math.GREEK_Sigma, "v.eff", Mod_Math.GREEK_Sigma, "v.total.R", "u", "water.R", Math.Round(MyW.SvR(i, MyN), 3), DS.ProjectInfo.UnitS)
+                        MyXML.Add_TwoParameterSubtract(GeometryHelpers.GREEK_Sigma, "v.eff", GeometryHelpers.GREEK_Sigma, "v.total.R", "u", "water.R", Math.Round(MyW.SvR(i, MyN), 3), DS.ProjectInfo.UnitS)
                     End If
                     ' D follows the soil index even when no sample was written, so a
                     ' zero-stress node does not shift the sample to the next node of the same

@@ -152,7 +152,7 @@ Partial Module MOD_DeepCalculator
 
                             MyW.SpLI(Myi).LayerIndex(MyN) = 1
                             MyW.SpLJ(Myi).LayerIndex(MyN) = 1
-                            MyW.SpLJ(Myi).Fr(MyN) = RAD(MySoils(MyB.MyLayers(CLayer).LayerIndx).FR)
+                            MyW.SpLJ(Myi).Fr(MyN) = ToRadians(MySoils(MyB.MyLayers(CLayer).LayerIndx).FR)
                             MyW.SpLJ(Myi).c(MyN) = MySoils(MyB.MyLayers(CLayer).LayerIndx).c * ConvC
 
                             ' Only SoilType 1 can start undrained, and it takes IsUndrained from
@@ -289,7 +289,7 @@ Partial Module MOD_DeepCalculator
                         End If
                         MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
                         MyW.SpLJ(Myi).LayerIndex(MyN) = CLayer
-                        MyW.SpLJ(Myi).Fr(MyN) = RAD(MySoils(MyB.MyLayers(CLayer).LayerIndx).FR)
+                        MyW.SpLJ(Myi).Fr(MyN) = ToRadians(MySoils(MyB.MyLayers(CLayer).LayerIndx).FR)
 
                         MyW.SpLJ(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
 
@@ -328,7 +328,7 @@ Partial Module MOD_DeepCalculator
 
                         MyW.SpLI(Myi).SoilIndex(MyN) = MyB.MyLayers(CLayer).LayerIndx
                         MyW.SpLI(Myi).LayerIndex(MyN) = CLayer
-                        MyW.SpLI(Myi).Fr(MyN) = RAD(MySoils(MyB.MyLayers(CLayer).LayerIndx).FR)
+                        MyW.SpLI(Myi).Fr(MyN) = ToRadians(MySoils(MyB.MyLayers(CLayer).LayerIndx).FR)
 
 
                         If MySoils(MyB.MyLayers(CLayer).LayerIndx).SoilType <> 1 Then

@@ -650,7 +650,7 @@ Partial Module MOD_DesignSection
                 X2 = MyST.SurfaceL(i + 1).X
                 AZ1 = MyST.SurfaceL(i).Y
                 AZ2 = MyST.SurfaceL(i + 1).Y
-                HasX = Mod_Math.LinesIntersect(I1x, k1, AX, X1, AZ1, X2, AZ2, J1, I1z)
+                HasX = GeometryHelpers.LinesIntersect(I1x, k1, AX, X1, AZ1, X2, AZ2, J1, I1z)
                 ' Segments lying wholly at the reference elevation never change the result,
                 ' whatever LinesIntersect returns.
                 If AZ1 <> BAS_LEVEL Or AZ2 <> BAS_LEVEL Then

@@ -122,7 +122,7 @@ Partial Module MOD_DesignSection
             'water pressures
             Dim Umax As Double
             If MyDrawResults(6) Then
-                Umax = Mod_Math.Array_FindMax(RES.StressPoints(MyN).U)
+                Umax = GeometryHelpers.Array_FindMax(RES.StressPoints(MyN).U)
                 ' When no point has a positive U, the pore pressures are skipped along with their
                 ' gap, which also avoids dividing by zero.
                 If Umax > 0 Then

@@ -294,7 +294,7 @@ Partial Module MOD_DesignSection
         Dim MarkerDs As DataSeriesSettings
         ' If FindAnglefromX throws, Alfa stays 0 and the arrow is drawn at angle 0.
         Try
-            Alfa = Mod_Math.FindAnglefromX(MyL.Px(MyStage), MyL.Pz(MyStage), 0, 0)
+            Alfa = GeometryHelpers.FindAnglefromX(MyL.Px(MyStage), MyL.Pz(MyStage), 0, 0)
         Catch ex As Exception
 
         End Try
@@ -587,7 +587,7 @@ Partial Module MOD_DesignSection
                         If sa0 <= y1 And sa0 > y0 And sa1 < y0 Then
 
 
-                            xT0m = Mod_Math.Find_VALinBetweenX(sa0, y0, x0, y1, x1)
+                            xT0m = GeometryHelpers.Find_VALinBetweenX(sa0, y0, x0, y1, x1)
 
                             XP0 = CInt(myXo + (xT0m - Xmin) * xSign * ScaleX)
 
@@ -609,9 +609,9 @@ Partial Module MOD_DesignSection
 
                         If sa0 < y1 And sa0 > y0 And sa1 >= y0 And sa1 <= y1 Then
 
-                            xT0m = Mod_Math.Find_VALinBetweenX(sa0, y0, x0, y1, x1)
+                            xT0m = GeometryHelpers.Find_VALinBetweenX(sa0, y0, x0, y1, x1)
                             XP0 = CInt(myXo + (xT0m - Xmin) * xSign * ScaleX)
-                            xB1m = Mod_Math.Find_VALinBetweenX(sa1, y0, x0, y1, x1)
+                            xB1m = GeometryHelpers.Find_VALinBetweenX(sa1, y0, x0, y1, x1)
                             Xbottom = CInt(myXo + (xB1m - Xmin) * xSign * ScaleX)
 
 
@@ -629,7 +629,7 @@ Partial Module MOD_DesignSection
 
                         If sa0 >= y1 And sa1 >= y0 And sa1 < y1 Then ' ###### ELEV B IS ABOVE THE BOTTOM SECTION ONLY
 
-                            xB1m = Mod_Math.Find_VALinBetweenX(sa1, y0, x0, y1, x1)
+                            xB1m = GeometryHelpers.Find_VALinBetweenX(sa1, y0, x0, y1, x1)
                             Xbottom = CInt(myXo + (xB1m - Xmin) * xSign * ScaleX)
 
 
@@ -649,7 +649,7 @@ Partial Module MOD_DesignSection
                         If ii = 1 Then   ' ######## ELEVA-A lies between the two points below
                             If sa0 >= y0 And sa0 < y1 Then
 
-                                xT0m = Mod_Math.Find_VALinBetweenX(sa0, y0, x0, y1, x1)
+                                xT0m = GeometryHelpers.Find_VALinBetweenX(sa0, y0, x0, y1, x1)
 
                                 XP0 = CInt(myXo + (xT0m - Xmin) * xSign * ScaleX)
 
@@ -692,7 +692,7 @@ Partial Module MOD_DesignSection
                     ' ones above.
                     If y1 < y0 Then
                         If sa0 <= y0 And sa0 > y1 And sa1 < y1 Then
-                            xT0m = Mod_Math.Find_VALinBetweenX(sa0, y0, x0, y1, x1)
+                            xT0m = GeometryHelpers.Find_VALinBetweenX(sa0, y0, x0, y1, x1)
 
                             XP0 = CInt(myXo + (xT0m - Xmin) * xSign * ScaleX)
 
@@ -713,9 +713,9 @@ Partial Module MOD_DesignSection
                         ' IF XB0 IS BETWEEN THE TWO POINTS OF THE WALL AND XB1 IS BELOW
 
                         If sa0 < y0 And sa0 > y1 And sa1 >= y1 And sa1 <= y0 Then
-                            xT0m = Mod_Math.Find_VALinBetweenX(sa0, y0, x0, y1, x1)
+                            xT0m = GeometryHelpers.Find_VALinBetweenX(sa0, y0, x0, y1, x1)
                             XP0 = CInt(myXo + (xT0m - Xmin) * xSign * ScaleX)
-                            xB1m = Mod_Math.Find_VALinBetweenX(sa1, y0, x0, y1, x1)
+                            xB1m = GeometryHelpers.Find_VALinBetweenX(sa1, y0, x0, y1, x1)
                             Xbottom = CInt(myXo + (xB1m - Xmin) * xSign * ScaleX)
 
                             MyGpath.AddLine(Xa0, Xb0, XP0, Xb0)
@@ -732,7 +732,7 @@ Partial Module MOD_DesignSection
 
                         If sa0 >= y0 And sa1 >= y1 And sa1 < y0 Then
 
-                            xB1m = Mod_Math.Find_VALinBetweenX(sa1, y0, x0, y1, x1)
+                            xB1m = GeometryHelpers.Find_VALinBetweenX(sa1, y0, x0, y1, x1)
                             Xbottom = CInt(myXo + (xB1m - Xmin) * xSign * ScaleX)
 
                             MyGpath.AddLine(Xa0, Ya0, Xbottom, Xb1)
@@ -749,7 +749,7 @@ Partial Module MOD_DesignSection
                         If ii = 1 Then ' EL1-A is between the two points above
                             If sa0 >= y1 And sa0 < y0 Then
 
-                                xT0m = Mod_Math.Find_VALinBetweenX(sa0, y0, x0, y1, x1)
+                                xT0m = GeometryHelpers.Find_VALinBetweenX(sa0, y0, x0, y1, x1)
 
                                 XP0 = CInt(myXo + (xT0m - Xmin) * xSign * ScaleX)
 

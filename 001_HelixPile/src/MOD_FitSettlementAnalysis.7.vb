@@ -1082,8 +1082,8 @@ Partial Module MOD_FitSettlementAnalysis
             Dim uppboundF = PYsettlement.P.GetUpperBound(0)
             Dim measuredFinal = PYsettlement.P(uppboundF)
             Dim measuredDispatFinal = PYsettlement.y(uppboundF)
-            Dim calculatedDispatFinal = Mod_Math.Array_FindMax(PY.y)
-            Dim calculatedMaxForce = Mod_Math.Array_FindMax(PY.P)
+            Dim calculatedDispatFinal = GeometryHelpers.Array_FindMax(PY.y)
+            Dim calculatedMaxForce = GeometryHelpers.Array_FindMax(PY.P)
 
             ' Use the curve with the lower final displacement as the reference
             If calculatedDispatFinal <= measuredDispatFinal Then

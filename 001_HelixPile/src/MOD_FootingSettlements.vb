@@ -173,11 +173,11 @@ Module MOD_FootingSettlements
             Dim PX() As Double, PY() As Double
             F.GeneratePathPTS(PX, PY, True, False)
             ' A zero-area outline returns an empty list.
-            If Mod_Math.Region_Area(PX, PY, True) = 0 Then Return ListPointLoads
+            If GeometryHelpers.Region_Area(PX, PY, True) = 0 Then Return ListPointLoads
 
             Dim Xmax, Xmin, Ymin, Ymax As Double
-            Mod_Math.FindMaxMinOfArray(PX, Xmax, Xmin)
-            Mod_Math.FindMaxMinOfArray(PY, Ymax, Ymin)
+            GeometryHelpers.FindMaxMinOfArray(PX, Xmax, Xmin)
+            GeometryHelpers.FindMaxMinOfArray(PY, Ymax, Ymin)
 
             'set the number of nodes consistant the delta
             Dim nX As Double = (Xmax - Xmin) / DXmin
@@ -865,7 +865,7 @@ Module MOD_FootingSettlements
                     Dim Sinphy As Double = Sin(c.PHIrad)
                     ' R is c cos(phi), the envelope intercept at p = 0, matching qf.
                     Dim R As Double = c.c * Sqrt(1 - Sinphy ^ 2)
-                    Mod_Math.LinesInfiniteIntersect(0, R, Sinphy, False, c.p0, c.q0, m, FailurePt.X, FailurePt.Y)
+                    GeometryHelpers.LinesInfiniteIntersect(0, R, Sinphy, False, c.p0, c.q0, m, FailurePt.X, FailurePt.Y)
                 Else
                     FailurePt.X = c.p
                     FailurePt.Y = qf(c.p, c.PHIrad, c.c)

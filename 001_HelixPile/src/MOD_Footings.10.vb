@@ -99,7 +99,7 @@ Partial Module MOD_Footings
             yP = Wres.y
             ' The footing center is expressed in the wall's frame, whose x-axis angle is converted
             ' from radians to degrees; only the x value is returned.
-            Return GetTransformedCoordinates(xP, yP, Mod_Math.DEG(Wres.RES.xAxisRAD)).x
+            Return GetTransformedCoordinates(xP, yP, GeometryHelpers.DEG(Wres.RES.xAxisRAD)).x
         End Function
         Public Sub AddPile()
             ' Create a new instance of class pile
@@ -179,11 +179,11 @@ Partial Module MOD_Footings
             Dim xgl, ygl As Double
             If Piles.Count = 0 Then Exit Sub
             For i = 0 To Piles.Count - 1
-                Dim ang As Double = Mod_Math.RAD(THETA)
+                Dim ang As Double = GeometryHelpers.ToRadians(THETA)
                 xgl = Piles(i).localX
                 ygl = Piles(i).localY
                 If THETA <> 0 Then
-                    Mod_Math.Rotate_Coordinates(xgl, ygl, 0, 0, ang)
+                    GeometryHelpers.Rotate_Coordinates(xgl, ygl, 0, 0, ang)
                 End If
                 ' Local offsets are rotated by THETA about the footing center and then shifted
                 ' onto it; this must be rerun whenever x, y, z or THETA change so the piles follow
@@ -249,7 +249,7 @@ Partial Module MOD_Footings
             Dim ang As Double
             ' The plan outline used here is always the Bx by By rectangle, whatever Shape is.
             MyNodes = ReturnPlanNodeList(0)
-            ang = Mod_Math.RAD(THETAdeg)
+            ang = GeometryHelpers.ToRadians(THETAdeg)
             For i As Integer = 0 To MyNodes.Count - 1
                 ' One corner inside the strip between the two offset lines is enough to return
                 ' early.
@@ -259,10 +259,10 @@ Partial Module MOD_Footings
             Dim xW(1), yW(1), ixA() As Double, ixB() As Double
             ' A 2000-long segment along the wall direction through the wall point; the footing
             ' also counts when its outline crosses this segment.
-            xW(0) = xWall - 1000 * Math.Cos(Mod_Math.RAD(THETAdeg))
-            xW(1) = xWall + 1000 * Math.Cos(Mod_Math.RAD(THETAdeg))
-            yW(0) = yWall - 1000 * Math.Sin(Mod_Math.RAD(THETAdeg))
-            yW(1) = yWall + 1000 * Math.Sin(Mod_Math.RAD(THETAdeg))
+            xW(0) = xWall - 1000 * Math.Cos(GeometryHelpers.ToRadians(THETAdeg))
+            xW(1) = xWall + 1000 * Math.Cos(GeometryHelpers.ToRadians(THETAdeg))
+            yW(0) = yWall - 1000 * Math.Sin(GeometryHelpers.ToRadians(THETAdeg))
+            yW(1) = yWall + 1000 * Math.Sin(GeometryHelpers.ToRadians(THETAdeg))
             Dim MyNodes2 As List(Of Vertex)
             MyNodes2 = ReturnPlanVertexList(0)
             MyNodes2.Add(MyNodes2(0).Clone)
@@ -280,13 +280,13 @@ Partial Module MOD_Footings
             MyList.Add(New Node3D With {.X = x + Bx / 2, .Y = y + By / 2, .Z = z})
             MyList.Add(New Node3D With {.X = x - Bx / 2, .Y = y + By / 2, .Z = z})
             MyList.Add(New Node3D With {.X = x - Bx / 2, .Y = y - By / 2, .Z = z})
-            Mod_Math.Rotate_CoordinatesMult(MyList, x, y, Mod_Math.RAD(THETA))
+            GeometryHelpers.Rotate_CoordinatesMult(MyList, x, y, GeometryHelpers.ToRadians(THETA))
             Return MyList
         End Function
         Public Function ReturnPlanVertexList(ByRef MyN As Integer) As List(Of Vertex)
             Dim MyNode As New List(Of Node3D)
             MyNode = ReturnPlanNodeList(MyN)
-            Mod_Math.Rotate_CoordinatesMult(MyNode, x, y, Mod_Math.RAD(THETA))
+            GeometryHelpers.Rotate_CoordinatesMult(MyNode, x, y, GeometryHelpers.ToRadians(THETA))
             Dim MyL As New List(Of Vertex)
             For i As Integer = 0 To MyNode.Count - 1
                 MyL.Add(New Vertex With {.x = MyNode(i).X, .y = MyNode(i).Y, .z = z})
@@ -311,7 +311,7 @@ Partial Module MOD_Footings
             yW(0) = y
             ' Gives the footing center relative to the point (xwall, yWall) in a frame turned by
             ' THETAdeg.
-            Mod_Math.TransformCoordinatesXref(xW, yW, xwall, yWall, THETAdeg, False)
+            GeometryHelpers.TransformCoordinatesXref(xW, yW, xwall, yWall, THETAdeg, False)
             Return New Vertex With {.x = xW(0), .y = yW(0)}
         End Function
         Public Sub GenerateRectPileCap(ByRef nX As Integer, ByRef nY As Integer, ByRef STEP_X As Double, ByRef STEP_Y As Double, ByRef PILE_L As Double, ByRef PROTOTYPE_PILE As Helical_Pile)
@@ -671,8 +671,8 @@ Partial Module MOD_Footings
                     ' Rotation is about the local origin and must come before the move; moving
                     ' first would swing the outline about the global origin instead of the footing
                     ' center.
-                    Mod_Math.Rotate_CoordinatesMult(x1, y1, 0, 0, Mod_Math.RAD(THETA))
-                    Mod_Math.Move_Coordinates(x1, y1, x, y)
+                    GeometryHelpers.Rotate_CoordinatesMult(x1, y1, 0, 0, GeometryHelpers.ToRadians(THETA))
+                    GeometryHelpers.Move_Coordinates(x1, y1, x, y)
                 End If
             End If
         End Sub
@@ -682,13 +682,13 @@ Partial Module MOD_Footings
             GeneratePathPTS(x1, y1, True)
             ' Extents are taken from the outline after it is rotated and placed at the footing
             ' center.
-            Return Mod_Math.Array_FindMin(x1)
+            Return GeometryHelpers.Array_FindMin(x1)
         End Function
         Public Function ReturnMaxX() As Double
             Dim x1() As Double
             Dim y1() As Double
             GeneratePathPTS(x1, y1, True)
-            Return Mod_Math.Array_FindMax(x1)
+            Return GeometryHelpers.Array_FindMax(x1)
         End Function
         Public Function ReturnPlanArea(ByVal RemovePileAreas As Boolean) As Double
             Dim x1() As Double
@@ -697,7 +697,7 @@ Partial Module MOD_Footings
             ' The local outline is enough here because area does not change under rotation or
             ' translation.
             GeneratePathPTS(x1, y1, False)
-            A = Mod_Math.Region_Area(x1, y1, True)
+            A = GeometryHelpers.Region_Area(x1, y1, True)
             If RemovePileAreas Then
                 A = A - TotalPileArea()
             End If

@@ -17,7 +17,7 @@ Partial Module MOD_Footings
             mynode.Y = L.Y
 
             If Me.THETA <> 0 Then
-                Rotate_Coordinates(mynode.X, mynode.Y, 0, 0, RAD(Me.THETA))
+                Rotate_Coordinates(mynode.X, mynode.Y, 0, 0, ToRadians(Me.THETA))
             End If
             mynode.X += x
             mynode.Y += y
@@ -236,7 +236,7 @@ Partial Module MOD_Footings
 
             Dim PTSATVECTOR As List(Of Node3D)
             ' AngREF is in degrees and is converted for the line search.
-            PTSATVECTOR = ReturnListOfInterectionsAlongLinePath(New NODE With {.X = Me.x, .Y = Me.y}, RAD(AngREF))
+            PTSATVECTOR = ReturnListOfInterectionsAlongLinePath(New NODE With {.X = Me.x, .Y = Me.y}, ToRadians(AngREF))
             If PTSATVECTOR.Count = 0 Then
                 Return Nothing
             ElseIf PTSATVECTOR.Count = 1 Then
@@ -269,7 +269,7 @@ Partial Module MOD_Footings
             Dim PTSATVECTORreverse As New List(Of Node3D)
             PTSATVECTORreverse.Add(PTSATVECTOR(id1).Clone)
             PTSATVECTORreverse.Add(PTSATVECTOR(id2).Clone)
-            Dim ang2 As Double = RAD(AngREF)
+            Dim ang2 As Double = ToRadians(AngREF)
 
             Dim PTrotated As New List(Of Node3D)
             PTrotated.Add(PTSATVECTOR(id1).Clone)

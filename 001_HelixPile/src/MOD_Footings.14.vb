@@ -33,7 +33,7 @@ Partial Module MOD_Footings
                 If DrawNameAtBottom Then
                     ' The name goes 15 pixels below the tip. Model Y is measured down from Ymax
                     ' because screen Y grows downward.
-                    g.DrawString(MyPile.MyPile.Name, MyFontSmall, Brushes.Black, CInt(Xo + ((MyPile.MyPile.X - MyPile.MyPile.GetLength * Math.Cos(RAD(MyPile.Angle))) - MyG.Xmin) * MyG.ScaleX), CInt(Yo + ((MyG.Ymax - (MyPile.Z - MyPile.MyPile.GetLength * Math.Sin(RAD(MyPile.Angle)))) * MyG.ScaleY)) + 15)
+                    g.DrawString(MyPile.MyPile.Name, MyFontSmall, Brushes.Black, CInt(Xo + ((MyPile.MyPile.X - MyPile.MyPile.GetLength * Math.Cos(ToRadians(MyPile.Angle))) - MyG.Xmin) * MyG.ScaleX), CInt(Yo + ((MyG.Ymax - (MyPile.Z - MyPile.MyPile.GetLength * Math.Sin(ToRadians(MyPile.Angle)))) * MyG.ScaleY)) + 15)
                 End If
             Catch ex As Exception
 
@@ -102,7 +102,7 @@ Partial Module MOD_Footings
             Dim L As Double = MyPile.MyPile.GetLength
             ' The tip lies below the head by the length times the sine of the batter angle. For
             ' example, Z=0 and L=10 give -10 at 90 degrees and about -8.66 at 60 degrees.
-            Return MyPile.Z - L * Math.Sin(RAD(MyPile.MyPile.Angle))
+            Return MyPile.Z - L * Math.Sin(ToRadians(MyPile.MyPile.Angle))
         End Function
         Public Sub modifyunits(ByRef Utemp As ModMain.UnitConversion, ByRef DoRound As Boolean, ByRef DS As MOD_DesignSection.DesignSection)
             With Utemp
@@ -147,7 +147,7 @@ Partial Module MOD_Footings
             End If
             ' The square is built aligned to the axes and then turned about the pile centre by the
             ' footing angle plus the pile's own rotation, both in degrees.
-            Dim ThisTHETA As Double = RAD(THETAfootDEG + Me.localROT)
+            Dim ThisTHETA As Double = ToRadians(THETAfootDEG + Me.localROT)
             NewPath.Add(New Node3D With {.X = MyPile.X - HW, .Y = MyPile.Y - HW, .Z = THIS_ZC})
             NewPath.Add(New Node3D With {.X = MyPile.X - HW, .Y = MyPile.Y + HW, .Z = THIS_ZC})
             NewPath.Add(New Node3D With {.X = MyPile.X + HW, .Y = MyPile.Y + HW, .Z = THIS_ZC})

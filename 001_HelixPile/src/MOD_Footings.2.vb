@@ -198,7 +198,7 @@ Partial Module MOD_Footings
 
             ' The footing's own rotation about its centre must come first. The wall transform
             ' about (xWall, yWall) then maps the corners into the wall frame.
-            If THETA <> 0 Then Rotate_CoordinatesMult(xrot, yrot, Me.x, Me.y, RAD(THETA))  ' ROTATION with corresponca to ACAD pile
+            If THETA <> 0 Then Rotate_CoordinatesMult(xrot, yrot, Me.x, Me.y, ToRadians(THETA))  ' ROTATION with corresponca to ACAD pile
             If THETAdeg <> 0 Then TransformCoordinatesXref(xrot, yrot, xWall, yWall, THETAdeg, False)  '<- APPLY WITH CORRESPONDANCE TO WALL
 
             xmin = Array_FindMin(xrot)

@@ -232,7 +232,7 @@ Partial Module MOD_Footings
 
             Dim maxVbot As Double = 0
             For Each FP In Piles
-                maxVbot = Max(maxVbot, Sqrt((FP.MyPile.MyRes.StressPoints(MyN).PYpileRES(0).VBOT_XX ^ 2) + (FP.MyPile.MyRes.StressPoints(MyN).PYpileRES(0).VBOT_YY ^ 2)) + 0.25 * Abs(Cos(RAD(FP.MyPile.MyPile.Angle)) * FP.MyPile.MyRes.StressPoints(MyN).PYpileRES(0).Paxial))
+                maxVbot = Max(maxVbot, Sqrt((FP.MyPile.MyRes.StressPoints(MyN).PYpileRES(0).VBOT_XX ^ 2) + (FP.MyPile.MyRes.StressPoints(MyN).PYpileRES(0).VBOT_YY ^ 2)) + 0.25 * Abs(Cos(ToRadians(FP.MyPile.MyPile.Angle)) * FP.MyPile.MyRes.StressPoints(MyN).PYpileRES(0).Paxial))
             Next
 
             For Each SprRest In RestrainSlabSprings
@@ -410,7 +410,7 @@ Partial Module MOD_Footings
 
             Dim Angle1, Angle2, Angle3 As Double
             Dim Xpix, Ypix As Single
-            Angle1 = Mod_Math.FindAnglefromX(R3.N(0), R3.N(1))
+            Angle1 = GeometryHelpers.FindAnglefromX(R3.N(0), R3.N(1))
             Angle2 = Angle1
             Angle3 = Angle1 * 180 / PI
             Angle1 += PI / 2

@@ -26,7 +26,7 @@ Partial Module MOD_Footings
             ' The footing's own THETA is applied about its centre first. Only after that are the
             ' points moved into the wall frame.
             If THETA <> 0 Then
-                thetaRad = RAD(THETA)
+                thetaRad = ToRadians(THETA)
                 Rotate_CoordinatesMult(xP, yP, x, y, thetaRad)
             End If
             If THETAdeg <> 0 Then TransformCoordinatesXref(xP, yP, xWall, yWall, THETAdeg, False)

@@ -252,9 +252,9 @@ Partial Module MOD_Footings
             ' This tests and applies the footing's own THETA, in degrees converted by RAD.
             ' THETAdeg is used only in the transform that follows.
             If Not THETA = 0 Then
-                Rotate_CoordinatesMult(xcoords, ycoords, Me.x, Me.y, RAD(THETA))
+                Rotate_CoordinatesMult(xcoords, ycoords, Me.x, Me.y, ToRadians(THETA))
             End If
-            Call Mod_Math.TransformCoordinatesXref(xcoords, ycoords, X, Y, THETAdeg, False)
+            Call GeometryHelpers.TransformCoordinatesXref(xcoords, ycoords, X, Y, THETAdeg, False)
             N = 3
             ReDim SIGMA(N)
             ReDim J(N)
@@ -274,10 +274,10 @@ Partial Module MOD_Footings
 
             ' After rotation the corners no longer line up with the axes. The min and max values
             ' give the enclosing box that the region tests run on.
-            ymin = Mod_Math.Array_FindMin(ycoords)
-            ymax = Mod_Math.Array_FindMax(ycoords)
-            xmin = Mod_Math.Array_FindMin(xcoords)
-            xmax = Mod_Math.Array_FindMax(xcoords)
+            ymin = GeometryHelpers.Array_FindMin(ycoords)
+            ymax = GeometryHelpers.Array_FindMax(ycoords)
+            xmin = GeometryHelpers.Array_FindMin(xcoords)
+            xmax = GeometryHelpers.Array_FindMax(xcoords)
 
             If X >= xmax And ay <= ymin Then
                 '****************quadrant 1 check ay

@@ -203,7 +203,7 @@ Partial Module MOD_Helical
                                 ' is used. So with 4 plates and THETA_DEG 0, the first plate sits
                                 ' at 2π + π/2 + π/2 = 3π.
                                 Dim AngleStart As Double = 2 * PI / PFconfig.NPLATES
-                                Dim AngleCon As Double = 2 * PI + AngleStart + RAD(PF.THETA_DEG)
+                                Dim AngleCon As Double = 2 * PI + AngleStart + ToRadians(PF.THETA_DEG)
                                 Dim FinBr As SolidBrush = New SolidBrush(Color.DarkSlateGray)
                                 If ShowTransparentB Then FinBr.Color = Color.FromArgb(TranLevel, Color.DarkSlateGray)
 
@@ -215,16 +215,16 @@ Partial Module MOD_Helical
                                     ' give cc = 0.5 * 0.5 = 0.25 and Atan(0.866 / 0.25) ≈ 73.9°.
                                     ' Atan returns values between -90° and 90°, so cc < 0 gives a
                                     ' negative angle.
-                                    Dim PilePlan As Double = RAD(Angle)
+                                    Dim PilePlan As Double = ToRadians(Angle)
                                     If Round(Cos(PilePlan), 4) <> 1 Then
                                         If AnglePlan <> 0 Then
-                                            Dim cc As Double = Cos(PilePlan) * Cos(RAD(AnglePlan))
+                                            Dim cc As Double = Cos(PilePlan) * Cos(ToRadians(AnglePlan))
                                             PilePlan = Math.Atan(Sin(PilePlan) / cc)
                                         End If
 
                                     End If
 
-                                    Dim FINNodesCappef As List(Of Node3D) = PFconfig.GenerateDrawNodesPileNH(Nodes, X, Z, PilePlan, AngleCon, LS, MyI, RAD(AnglePlan))
+                                    Dim FINNodesCappef As List(Of Node3D) = PFconfig.GenerateDrawNodesPileNH(Nodes, X, Z, PilePlan, AngleCon, LS, MyI, ToRadians(AnglePlan))
 
                                     If FINNodesCappef.Count > 1 Then
                                         Dim GP1 As GraphicsPath = MOD_PileClass.Pile.GenerateGraphicsPathFromNode3D(FINNodesCappef, Xo, Yo, MyG)
@@ -236,7 +236,7 @@ Partial Module MOD_Helical
                                             ' The flange is generated at a quarter turn from its
                                             ' fin plate. It is drawn only when more than three
                                             ' nodes come back.
-                                            Dim TFlangePineNodes = PFconfig.GenerateDrawNodesPileTFlangeExact(Nodes, X, Z, PilePlan, AngleCon + PI / 2, LS, MyI, PFconfig, RAD(AnglePlan))
+                                            Dim TFlangePineNodes = PFconfig.GenerateDrawNodesPileTFlangeExact(Nodes, X, Z, PilePlan, AngleCon + PI / 2, LS, MyI, PFconfig, ToRadians(AnglePlan))
                                             If TFlangePineNodes IsNot Nothing Then
                                                 If TFlangePineNodes.Count > 3 Then
 

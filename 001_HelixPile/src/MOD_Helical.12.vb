@@ -517,7 +517,7 @@ Partial Module MOD_Helical
                     MyDS.SetFromConcreteSection(RC, 0, True, False, True, 0, RC.IsBeam, 1, Concrete, RebarSteel, MOD_3D_Project.Project3D.GeneralInfo)
 
                     'Draw Concrete Section
-                    MyDS.DrawRotatedPlan(g, Xo, Yo, MyG.ScaleX, MyI.ConvDX, RAD(90 - THETA), MyG, MyXpile, MyYpile, MyDS.GRP)
+                    MyDS.DrawRotatedPlan(g, Xo, Yo, MyG.ScaleX, MyI.ConvDX, ToRadians(90 - THETA), MyG, MyXpile, MyYpile, MyDS.GRP)
 
                     'Draw Rebars
                     MyDS.DrawPositionedRebarsRotated(g, MyDS.MyRB, False, X2, Y2, MyG.ScaleX, SCL, -THETA * PI / 180 + PI / 2, Color.Black)

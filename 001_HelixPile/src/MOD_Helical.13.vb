@@ -222,7 +222,7 @@ Partial Module MOD_Helical
             m = Me.Angle * System.Math.PI / 180.0F
             ' XT is the cosine of the plan angle. It scales only the X offsets, and Z uses the
             ' in-plane angle alone.
-            XT = Math.Cos(Mod_Math.RAD(AnglePlan))
+            XT = Math.Cos(GeometryHelpers.ToRadians(AnglePlan))
 
             If H.UseDifferentPlates Then H.Nhelix = H.MyPlates.Count
             If MyPlates Is Nothing Then GeneratePlatePositioned(H, OptIncludeExternalRC)

@@ -6,57 +6,57 @@ Module MOD_HelicalPileResults
 
 
     ''' <summary>
-    ''' Copies every per-point array through Mod_Math.Array_Copy. Arrays of results, lists and
+    ''' Copies every per-point array through GeometryHelpers.Array_Copy. Arrays of results, lists and
     ''' HasExternalCasing are assigned, so source and destination then share the same array or list
     ''' object. MyXML is not copied. destination must stay ByRef because StressPoint is a structure.
     ''' </summary>
     Public Sub CopyStressPoint(ByRef source As StressPoint, ByRef destination As StressPoint)
-        Mod_Math.Array_Copy(source.Z, destination.Z)
-        Mod_Math.Array_Copy(source.X, destination.X)
-        Mod_Math.Array_Copy(source.Y, destination.Y)
-        Mod_Math.Array_Copy(source.SVeff, destination.SVeff)
-        Mod_Math.Array_Copy(source.SHeff, destination.SHeff)
-        Mod_Math.Array_Copy(source.KhLat, destination.KhLat)
-        Mod_Math.Array_Copy(source.SVtot, destination.SVtot)
-        Mod_Math.Array_Copy(source.U, destination.U)
-        Mod_Math.Array_Copy(source.fr, destination.fr)
-        Mod_Math.Array_Copy(source.q, destination.q)
-        Mod_Math.Array_Copy(source.c, destination.c)
-        Mod_Math.Array_Copy(source.tf_shaft, destination.tf_shaft)
-        Mod_Math.Array_Copy(source.tf_down, destination.tf_down)
-        Mod_Math.Array_Copy(source.PdownDrag, destination.PdownDrag)
-        Mod_Math.Array_Copy(source.dyGlobal, destination.dyGlobal)
-        Mod_Math.Array_Copy(source.tf_shaftForTorque, destination.tf_shaftForTorque)
-        Mod_Math.Array_Copy(source.D_Shaft, destination.D_Shaft)
-        Mod_Math.Array_Copy(source.D_FINS, destination.D_FINS)
+        GeometryHelpers.Array_Copy(source.Z, destination.Z)
+        GeometryHelpers.Array_Copy(source.X, destination.X)
+        GeometryHelpers.Array_Copy(source.Y, destination.Y)
+        GeometryHelpers.Array_Copy(source.SVeff, destination.SVeff)
+        GeometryHelpers.Array_Copy(source.SHeff, destination.SHeff)
+        GeometryHelpers.Array_Copy(source.KhLat, destination.KhLat)
+        GeometryHelpers.Array_Copy(source.SVtot, destination.SVtot)
+        GeometryHelpers.Array_Copy(source.U, destination.U)
+        GeometryHelpers.Array_Copy(source.fr, destination.fr)
+        GeometryHelpers.Array_Copy(source.q, destination.q)
+        GeometryHelpers.Array_Copy(source.c, destination.c)
+        GeometryHelpers.Array_Copy(source.tf_shaft, destination.tf_shaft)
+        GeometryHelpers.Array_Copy(source.tf_down, destination.tf_down)
+        GeometryHelpers.Array_Copy(source.PdownDrag, destination.PdownDrag)
+        GeometryHelpers.Array_Copy(source.dyGlobal, destination.dyGlobal)
+        GeometryHelpers.Array_Copy(source.tf_shaftForTorque, destination.tf_shaftForTorque)
+        GeometryHelpers.Array_Copy(source.D_Shaft, destination.D_Shaft)
+        GeometryHelpers.Array_Copy(source.D_FINS, destination.D_FINS)
 
-        Mod_Math.Array_Copy(source.tf_cylinder, destination.tf_cylinder)
-        Mod_Math.Array_Copy(source.D_Cylinder, destination.D_Cylinder)
-        Mod_Math.Array_Copy(source.xWidth, destination.xWidth)
-        Mod_Math.Array_Copy(source.yWidth, destination.yWidth)
-        Mod_Math.Array_Copy(source.OCR, destination.OCR)
+        GeometryHelpers.Array_Copy(source.tf_cylinder, destination.tf_cylinder)
+        GeometryHelpers.Array_Copy(source.D_Cylinder, destination.D_Cylinder)
+        GeometryHelpers.Array_Copy(source.xWidth, destination.xWidth)
+        GeometryHelpers.Array_Copy(source.yWidth, destination.yWidth)
+        GeometryHelpers.Array_Copy(source.OCR, destination.OCR)
 
-        Mod_Math.Array_Copy(source.MySurfaceAng, destination.MySurfaceAng)
-        Mod_Math.Array_Copy(source.KaLat, destination.KaLat)
-        Mod_Math.Array_Copy(source.KpLat, destination.KpLat)
-        Mod_Math.Array_Copy(source.N60, destination.N60)
-        Mod_Math.Array_Copy(source.N60_NotDepthCorrected, destination.N60_NotDepthCorrected)
-        Mod_Math.Array_Copy(source.Nspt, destination.Nspt)
-        Mod_Math.Array_Copy(source.N10, destination.N10)
-        Mod_Math.Array_Copy(source.Vpile, destination.Vpile)
-        Mod_Math.Array_Copy(source.Omega, destination.Omega)
-        Mod_Math.Array_Copy(source.NHsectionID, destination.NHsectionID)
-        Mod_Math.Array_Copy(source.percentageL, destination.percentageL)
-        Mod_Math.Array_Copy(source.Lid, destination.Lid)
-        Mod_Math.Array_Copy(source.PER, destination.PER)
-        Mod_Math.Array_Copy(source.X3D, destination.X3D)
-        Mod_Math.Array_Copy(source.Y3D, destination.Y3D)
-        Mod_Math.Array_Copy(source.Z3D, destination.Z3D)
-        Mod_Math.Array_Copy(source.dz_soil, destination.dz_soil)
-        Mod_Math.Array_Copy(source.uWaveX, destination.uWaveX)
-        Mod_Math.Array_Copy(source.uWaveY, destination.uWaveY)
-        Mod_Math.Array_Copy(source.uFlowX, destination.uFlowX)
-        Mod_Math.Array_Copy(source.uFlowY, destination.uFlowY)
+        GeometryHelpers.Array_Copy(source.MySurfaceAng, destination.MySurfaceAng)
+        GeometryHelpers.Array_Copy(source.KaLat, destination.KaLat)
+        GeometryHelpers.Array_Copy(source.KpLat, destination.KpLat)
+        GeometryHelpers.Array_Copy(source.N60, destination.N60)
+        GeometryHelpers.Array_Copy(source.N60_NotDepthCorrected, destination.N60_NotDepthCorrected)
+        GeometryHelpers.Array_Copy(source.Nspt, destination.Nspt)
+        GeometryHelpers.Array_Copy(source.N10, destination.N10)
+        GeometryHelpers.Array_Copy(source.Vpile, destination.Vpile)
+        GeometryHelpers.Array_Copy(source.Omega, destination.Omega)
+        GeometryHelpers.Array_Copy(source.NHsectionID, destination.NHsectionID)
+        GeometryHelpers.Array_Copy(source.percentageL, destination.percentageL)
+        GeometryHelpers.Array_Copy(source.Lid, destination.Lid)
+        GeometryHelpers.Array_Copy(source.PER, destination.PER)
+        GeometryHelpers.Array_Copy(source.X3D, destination.X3D)
+        GeometryHelpers.Array_Copy(source.Y3D, destination.Y3D)
+        GeometryHelpers.Array_Copy(source.Z3D, destination.Z3D)
+        GeometryHelpers.Array_Copy(source.dz_soil, destination.dz_soil)
+        GeometryHelpers.Array_Copy(source.uWaveX, destination.uWaveX)
+        GeometryHelpers.Array_Copy(source.uWaveY, destination.uWaveY)
+        GeometryHelpers.Array_Copy(source.uFlowX, destination.uFlowX)
+        GeometryHelpers.Array_Copy(source.uFlowY, destination.uFlowY)
 
         destination.PYpileRES = source.PYpileRES
         destination.PYpileRESDyn = source.PYpileRESDyn
@@ -89,8 +89,8 @@ Module MOD_HelicalPileResults
         End If
     End Sub
     Public Sub CopyPYresponse(ByRef P1 As PYresponse, ByRef P2 As PYresponse)
-        Mod_Math.Array_Copy(P1.P, P2.P)
-        Mod_Math.Array_Copy(P1.y, P2.y)
+        GeometryHelpers.Array_Copy(P1.P, P2.P)
+        GeometryHelpers.Array_Copy(P1.y, P2.y)
         ' A blank or unset source name leaves the destination's name in place. In VB, Nothing
         ' compares equal to "", so it does not overwrite either.
         If P1.Name <> "" Then P2.Name = P1.Name
@@ -1380,7 +1380,7 @@ Module MOD_HelicalPileResults
             'Draw grid
             On Error GoTo L0
 
-            Dim Xmax As Double = Mod_Math.Array_FindMax(TtorqueCalc)
+            Dim Xmax As Double = GeometryHelpers.Array_FindMax(TtorqueCalc)
             ' The axis must also reach the anchor's Ty, because the capacity line drawn at the end
             ' sits at |Ty| and would otherwise fall off the graph.
             Xmax = Math.Max(Xmax, ModMain.HelicalAnchors(SP.MyPile.Index).Ty)

@@ -109,7 +109,7 @@ Public Class HoekBrownConverter
         ' Asin needs h^-1.5 of 1 or less, so h must be at least 1.
         a = 30.0# + 0.33 * Math.Asin(h ^ (-1.5))
 
-        Return Atan(Sqrt(4 * h * (Cos(RAD(a))) ^ 2 - 1))
+        Return Atan(Sqrt(4 * h * (Cos(ToRadians(a))) ^ 2 - 1))
     End Function
 
     ''' <summary>

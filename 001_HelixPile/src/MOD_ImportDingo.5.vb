@@ -1397,7 +1397,7 @@ Partial Module MOD_ImportDingo
             End If
 
             ' Default values for other parameters
-            newSoil.KoNC = 1 - Math.Sin(RAD(newSoil.FR))
+            newSoil.KoNC = 1 - Math.Sin(ToRadians(newSoil.FR))
             newSoil.nOCR = 0.8
             ' Any gd set in a case is replaced here, so Gault's 16 ends as its gt of 19.5.
             newSoil.gd = newSoil.gt
@@ -1411,7 +1411,7 @@ Partial Module MOD_ImportDingo
                 ' A peak angle is derived only when no case set one, so the OXC 27.5 and LC 20 are
                 ' kept. With RAD and DEG converting degrees and radians, FRcv 30 gives atan(0.5236
                 ' / 1.5) ≈ 19.2.
-                If newSoil.FRpeak = 0 Then newSoil.FRpeak = Math.Round(DEG(Math.Atan(RAD(newSoil.FRcv) / 1.5)), 1)
+                If newSoil.FRpeak = 0 Then newSoil.FRpeak = Math.Round(DEG(Math.Atan(ToRadians(newSoil.FRcv) / 1.5)), 1)
                 newSoil.IsUndrained = True
                 newSoil.IsDrained = False
 

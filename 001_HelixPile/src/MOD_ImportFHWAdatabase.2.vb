@@ -143,11 +143,11 @@ Partial Module MOD_ImportFHWAdatabase
                                 ' KoNC = 1 - sin(FR), with FR in degrees. Example: FR = 30 gives
                                 ' 0.5. It is written to the shared soil, so every layer using that
                                 ' soil recomputes the same value.
-                                P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(Mod_Math.RAD(P3.Soils(currentSoilIndx).FR))
+                                P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FR))
                             End If
                         Else
                             layer.OCR = Math.Max(1, P3.Soils(currentSoilIndx).OCR)
-                            P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(Mod_Math.RAD(P3.Soils(currentSoilIndx).FR))
+                            P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FR))
                         End If
 
                         ' layer.OCR must be set first, because Ko_nOCR reads it. A missing or
@@ -157,11 +157,11 @@ Partial Module MOD_ImportFHWAdatabase
                                 layer.Ko = fhwaLayer.KoInterpreted
                             Else
                                 layer.Ko = Ko_nOCR(P3.Soils(currentSoilIndx), layer.OCR)
-                                P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(Mod_Math.RAD(P3.Soils(currentSoilIndx).FR))
+                                P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FR))
                             End If
                         Else
                             layer.Ko = Ko_nOCR(P3.Soils(currentSoilIndx), layer.OCR)
-                            P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(Mod_Math.RAD(P3.Soils(currentSoilIndx).FR))
+                            P3.Soils(currentSoilIndx).KoNC = 1 - Math.Sin(GeometryHelpers.ToRadians(P3.Soils(currentSoilIndx).FR))
                         End If
 
                         ' Elevations are rounded to centimetres before the shift below, so the

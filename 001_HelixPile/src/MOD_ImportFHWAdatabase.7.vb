@@ -199,7 +199,7 @@ Partial Module MOD_ImportFHWAdatabase
             section.Type = 4  ' Drilled Shaft
             ' A 90 cm shaft gets GREEK_PHI followed by "900mm". CreateAugerCastSection replaces
             ' that GREEK_PHI prefix, so it must stay at the front of the name.
-            section.Name = $"{Mod_Math.GREEK_PHI}{shaftDiameter * 10:F0}mm"  ' Name with diameter in mm
+            section.Name = $"{GeometryHelpers.GREEK_PHI}{shaftDiameter * 10:F0}mm"  ' Name with diameter in mm
 
             ' Set default reinforcing
             section.RStop(0).N = 8
@@ -271,7 +271,7 @@ Partial Module MOD_ImportFHWAdatabase
         ' Adjust for auger cast specific properties if needed
         If section IsNot Nothing Then
             ' Modify name to indicate it's an auger cast section
-            Dim replaceThisByGreekPhiSign As String = section.Name.Replace(Mod_Math.GREEK_PHI, "AC-")
+            Dim replaceThisByGreekPhiSign As String = section.Name.Replace(GeometryHelpers.GREEK_PHI, "AC-")
             ' The prefix swap relies on the drilled shaft name starting with GREEK_PHI, so a 90 cm
             ' shaft ends up named "AC-900mm".
             section.Name = replaceThisByGreekPhiSign
@@ -597,7 +597,7 @@ Partial Module MOD_ImportFHWAdatabase
             End If
 
             ' Ensure reasonable values
-            If topDiameter < tipDiameter Then Mod_Math.SwapValues(topDiameter, tipDiameter)
+            If topDiameter < tipDiameter Then GeometryHelpers.SwapValues(topDiameter, tipDiameter)
             ' Out-of-range diameters are replaced, not clamped to the bound. Below 15 cm they fall
             ' back to the defaults, and above 60 cm they drop to 50 or 40.
             If topDiameter < 15 Then topDiameter = 35.56    ' Minimum 15 cm diameter

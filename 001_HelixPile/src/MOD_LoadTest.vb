@@ -533,7 +533,7 @@ MyErr:
 
             ' The sign of the sum decides: y={0,-1,-2} sums to -3 and gives Tension, and a sum of
             ' 0 gives Compression. LoadType_B is never returned.
-            Dim sumDisplacement As Double = Mod_Math.ArraySum(PY.y)
+            Dim sumDisplacement As Double = GeometryHelpers.ArraySum(PY.y)
 
             ' Tổng độ lún >= 0: Compression
             If sumDisplacement >= 0 Then
@@ -767,20 +767,20 @@ MyErr:
             If Me.PY.y IsNot Nothing Then
                 Dim originalY0 As Double = Me.PY.y(0)
                 If originalY0 <> 0 Then
-                    Mod_Math.Array_AddVal(Me.PY.y, (-1 * originalY0))
+                    GeometryHelpers.Array_AddVal(Me.PY.y, (-1 * originalY0))
                 End If
             End If
         End Sub
 
         Public Sub ReverseY()
             If Me.PY.y IsNot Nothing Then
-                Mod_Math.Array_Multiply(Me.PY.y, -1)
+                GeometryHelpers.Array_Multiply(Me.PY.y, -1)
             End If
         End Sub
 
         Public Sub ReverseP()
             If Me.PY.y IsNot Nothing Then
-                Mod_Math.Array_Multiply(Me.PY.P, -1)
+                GeometryHelpers.Array_Multiply(Me.PY.P, -1)
             End If
         End Sub
         ''' <summary>
@@ -896,7 +896,7 @@ MyErr:
             If Me.PY.y Is Nothing OrElse Me.PY.y.GetUpperBound(0) < 0 Then
                 Return yDefault
             Else
-                Dim y0 As Double = Mod_Math.Array_FindMax(Me.PY.y)
+                Dim y0 As Double = GeometryHelpers.Array_FindMax(Me.PY.y)
                 If y0 = 0 Then
                     Return yDefault
                 Else

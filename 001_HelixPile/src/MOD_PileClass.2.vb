@@ -20,13 +20,13 @@ Partial Module MOD_PileClass
             ResultString = "Comp. GEO Cap."
             'this implies fx is in compression
             If MyRes.Fx(MyN) >= 0 Then
-                Xmax = Mod_Math.Array_FindMax(MyRes.FdepthCOMP)
+                Xmax = GeometryHelpers.Array_FindMax(MyRes.FdepthCOMP)
                 Xmax = Math.Max(Xmax, MyRes.PultGEO(MyN))
-                If DrawMyResults(41) Then Xmax = Math.Max(Xmax, Mod_Math.Array_FindMax(MyRes.FdepthCOMP_ULT))
+                If DrawMyResults(41) Then Xmax = Math.Max(Xmax, GeometryHelpers.Array_FindMax(MyRes.FdepthCOMP_ULT))
                 ' The applied load is included so its vertical line fits inside the axis.
                 Xmax = Math.Max(Xmax, MyRes.Fx(MyN))
             Else
-                Xmax = Mod_Math.Array_FindMax(MyRes.FdepthTEN)
+                Xmax = GeometryHelpers.Array_FindMax(MyRes.FdepthTEN)
                 Xmax = Math.Max(Xmax, MyRes.PultGEOtension(MyN))
                 ' Tension Fx is negative, so its magnitude is used against the positive capacity
                 ' axis.
@@ -34,7 +34,7 @@ Partial Module MOD_PileClass
                 ResultString = "Tension GEO Cap."
             End If
             If MyRes.PYresponse IsNot Nothing AndAlso MyRes.PYresponse(MyN).P IsNot Nothing Then
-                Dim TempMax As Double = Mod_Math.Array_FindMax(MyRes.PYresponse(MyN).P)
+                Dim TempMax As Double = GeometryHelpers.Array_FindMax(MyRes.PYresponse(MyN).P)
                 Xmax = Math.Max(Xmax, TempMax)
             End If
             If DrawMyResults(37) Then Xmax = Math.Max(Xmax, MyRes.PallSTR(MyN))

@@ -361,7 +361,7 @@ Module MOD_PileFins
                         If dep <= PT(i).X Then
                             ' A depth before PT(0).X still uses the first segment, from PT(0) to
                             ' PT(1).
-                            Return (Mod_Math.Find_VALinBetweenX(dep, PT(i - 1).X, PT(i - 1).Z, PT(i).X, PT(i).Z)) * ConvFIN
+                            Return (GeometryHelpers.Find_VALinBetweenX(dep, PT(i - 1).X, PT(i - 1).Z, PT(i).X, PT(i).Z)) * ConvFIN
                         End If
                     Next
                     Return 0
@@ -410,7 +410,7 @@ Module MOD_PileFins
                 Dim ANGLE_ROT As Double = (ANGLE_PILE_VRAD - Math.PI / 2)
                 Dim sx As Double = 0
                 Dim sy As Double = 0
-                Mod_Math.Rotate_CoordinatesMult(NodesFIN, sx, sy, ANGLE_ROT)
+                GeometryHelpers.Rotate_CoordinatesMult(NodesFIN, sx, sy, ANGLE_ROT)
             End If
             'shift by PileX, PileZ
             For Each nd As Node3D In NodesFIN
@@ -459,7 +459,7 @@ Module MOD_PileFins
                 Dim L As Double = PileNodes(i).X
                 'find the first bigger (abs) value of X
                 Dim ID As Integer
-                ID = Mod_Math.Find_StartPointInX(LBase, L)
+                ID = GeometryHelpers.Find_StartPointInX(LBase, L)
                 If ID >= 0 Then
                     'the value was found..check that is not equal to ANY other value
                     'return -1 if an additional node should be created
@@ -473,7 +473,7 @@ Module MOD_PileFins
                             ph.Y = L
                             'interpolate value of X along LBase(ID,ID+1)
 
-                            ph.X = Mod_Math.Find_VALinBetweenX(L, LBase(ID), NodesFIN(ID).X, LBase(ID + 1), NodesFIN(ID + 1).X)
+                            ph.X = GeometryHelpers.Find_VALinBetweenX(L, LBase(ID), NodesFIN(ID).X, LBase(ID + 1), NodesFIN(ID + 1).X)
                             LBase.Insert(ID + 1, L)
                             NodesFIN.Insert(ID + 1, ph) 'add the new point
                         End If
@@ -494,7 +494,7 @@ Module MOD_PileFins
                     If Pval >= Math.Abs(PileNodes(ii).X) And Pval <= Math.Abs(PileNodes(ii + 1).X) Then
                         'the point I need to divide is comprised between ii and ii+1
                         'find the Ymirrored value by interpolating between
-                        Dim YINT As Double = Mod_Math.Find_VALinBetweenX(Pval, PileNodes(ii).X, PileNodes(ii).Y, PileNodes(ii + 1).X, PileNodes(ii + 1).Y)
+                        Dim YINT As Double = GeometryHelpers.Find_VALinBetweenX(Pval, PileNodes(ii).X, PileNodes(ii).Y, PileNodes(ii + 1).X, PileNodes(ii + 1).Y)
                         NodesFIN(i).X += 0.5 * YINT
                         Exit For
                     End If
@@ -534,7 +534,7 @@ Module MOD_PileFins
                 Dim L As Double = PileNodes(i).X
                 'find the first bigger (abs) value of X
                 Dim ID As Integer
-                ID = Mod_Math.Find_StartPointInX(LBase, L)
+                ID = GeometryHelpers.Find_StartPointInX(LBase, L)
                 If ID >= 0 Then
                     'the value was found..check that is not equal to ANY other value
                     'return -1 if an additional node should be created
@@ -548,7 +548,7 @@ Module MOD_PileFins
                             ph.Y = L
                             'interpolate value of X along LBase(ID,ID+1)
 
-                            ph.X = Mod_Math.Find_VALinBetweenX(L, LBase(ID), NodesFIN(ID).X, LBase(ID + 1), NodesFIN(ID + 1).X)
+                            ph.X = GeometryHelpers.Find_VALinBetweenX(L, LBase(ID), NodesFIN(ID).X, LBase(ID + 1), NodesFIN(ID + 1).X)
                             LBase.Insert(ID + 1, L)
                             NodesFIN.Insert(ID + 1, ph) 'add the new point
                         End If
@@ -567,7 +567,7 @@ Module MOD_PileFins
                     If Pval >= Math.Abs(PileNodes(ii).X) And Pval <= Math.Abs(PileNodes(ii + 1).X) Then
                         'the point I need to divide is comprised between ii and ii+1
                         'find the Ymirrored value by interpolating between
-                        Dim YINT As Double = Mod_Math.Find_VALinBetweenX(Pval, PileNodes(ii).X, PileNodes(ii).Y, PileNodes(ii + 1).X, PileNodes(ii + 1).Y)
+                        Dim YINT As Double = GeometryHelpers.Find_VALinBetweenX(Pval, PileNodes(ii).X, PileNodes(ii).Y, PileNodes(ii + 1).X, PileNodes(ii + 1).Y)
                         NodesFIN(i).X += 0.5 * YINT
                         Exit For
                     End If
@@ -603,7 +603,7 @@ Module MOD_PileFins
                 Dim ANGLE_ROT As Double = (ANGLE_PILE_VRAD - Math.PI / 2)
                 Dim sx As Double = 0
                 Dim sy As Double = 0
-                Mod_Math.Rotate_CoordinatesMult(NodesFIN, sx, sy, ANGLE_ROT)
+                GeometryHelpers.Rotate_CoordinatesMult(NodesFIN, sx, sy, ANGLE_ROT)
             End If
 
             'add the points shifted by R·cos(theta)
@@ -678,7 +678,7 @@ Module MOD_PileFins
                 Dim L As Double = PileNodes(i).X
                 'find the first bigger (abs) value of X
                 Dim ID As Integer
-                ID = Mod_Math.Find_StartPointInX(LBase, L)
+                ID = GeometryHelpers.Find_StartPointInX(LBase, L)
                 If ID >= 0 Then
                     'the value was found..check that is not equal to ANY other value
                     'return -1 if an additional node should be created
@@ -692,7 +692,7 @@ Module MOD_PileFins
                             ph.Y = L
                             'interpolate value of X along LBase(ID,ID+1)
 
-                            ph.X = Mod_Math.Find_VALinBetweenX(L, LBase(ID), NodesFIN(ID).X, LBase(ID + 1), NodesFIN(ID + 1).X)
+                            ph.X = GeometryHelpers.Find_VALinBetweenX(L, LBase(ID), NodesFIN(ID).X, LBase(ID + 1), NodesFIN(ID + 1).X)
                             LBase.Insert(ID + 1, L)
                             NodesFIN.Insert(ID + 1, ph) 'add the new point
                         End If
@@ -711,7 +711,7 @@ Module MOD_PileFins
                     If Pval >= Math.Abs(PileNodes(ii).X) And Pval <= Math.Abs(PileNodes(ii + 1).X) Then
                         'the point I need to divide is comprised between ii and ii+1
                         'find the Ymirrored value by interpolating between
-                        Dim YINT As Double = Mod_Math.Find_VALinBetweenX(Pval, PileNodes(ii).X, PileNodes(ii).Y, PileNodes(ii + 1).X, PileNodes(ii + 1).Y)
+                        Dim YINT As Double = GeometryHelpers.Find_VALinBetweenX(Pval, PileNodes(ii).X, PileNodes(ii).Y, PileNodes(ii + 1).X, PileNodes(ii + 1).Y)
                         NodesFIN(i).X += 0.5 * YINT
                         Exit For
                     End If
@@ -744,7 +744,7 @@ Module MOD_PileFins
                 Dim ANGLE_ROT As Double = (ANGLE_PILE_VRAD - Math.PI / 2)
                 Dim sx As Double = 0
                 Dim sy As Double = 0
-                Mod_Math.Rotate_CoordinatesMult(NodesFIN, sx, sy, ANGLE_ROT)
+                GeometryHelpers.Rotate_CoordinatesMult(NodesFIN, sx, sy, ANGLE_ROT)
             End If
             'shift by PileX, PileZ
             For Each nd As Node3D In NodesFIN
@@ -800,7 +800,7 @@ Module MOD_PileFins
             'add a point at LEXT, -LEXT
             For iH As Integer = 1 To NodesFIN.Count - 1
                 If LEXT <= Math.Abs(NodesFIN(iH).Y) Then
-                    Dim DMAGAIN As Double = Mod_Math.Find_VALinBetweenX(LEXT, Math.Abs(NodesFIN(iH - 1).Y), NodesFIN(iH - 1).X, Math.Abs(NodesFIN(iH).Y), NodesFIN(iH).X)
+                    Dim DMAGAIN As Double = GeometryHelpers.Find_VALinBetweenX(LEXT, Math.Abs(NodesFIN(iH - 1).Y), NodesFIN(iH - 1).X, Math.Abs(NodesFIN(iH).Y), NodesFIN(iH).X)
                     Dim ptADD As New Node3D With {.X = DMAGAIN, .Y = -LEXT}
                     NodesFIN.Insert(iH, ptADD)
                     Exit For
@@ -834,13 +834,13 @@ Module MOD_PileFins
             If NPLATES = 2 Then
                 'only one element
                 Dim DTotFin As Double = 2 * dfIN + dPILE
-                Dim xproj As Double = Math.Abs(DTotFin * Math.Cos(Mod_Math.RAD(FinStartRotationDEG)))
-                Dim yproj As Double = Math.Abs(DTotFin * Math.Sin(Mod_Math.RAD(FinStartRotationDEG)))
+                Dim xproj As Double = Math.Abs(DTotFin * Math.Cos(GeometryHelpers.ToRadians(FinStartRotationDEG)))
+                Dim yproj As Double = Math.Abs(DTotFin * Math.Sin(GeometryHelpers.ToRadians(FinStartRotationDEG)))
                 valx = Math.Max(valx, xproj)
                 valy = Math.Max(valy, yproj)
             Else
                 'start with the SMALLER ANGLE TO BE CHECKED in the interval of the finstrartROtationDeg and this angle + 360/NPLATES
-                Dim smaAngle As Double = Mod_Math.RAD(FinStartRotationDEG)
+                Dim smaAngle As Double = GeometryHelpers.ToRadians(FinStartRotationDEG)
                 Dim Dang As Double = Math.PI * 2 / NPLATES
                 Dim DTotFin As Double = dPILE + 2 * dfIN
                 Dim minx, maxx, miny, maxy As Double

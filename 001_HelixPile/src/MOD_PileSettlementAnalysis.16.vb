@@ -364,13 +364,13 @@ Partial Module MOD_PileSettlementAnalysis
                                     If MyFIN.NPLATES = 2 Then
                                         ' With two plates the tip-to-tip span is projected onto x
                                         ' and y by the arrangement angle. Widths only ever grow.
-                                        xW = Math.Abs(XA * Math.Cos(RAD(FINO.THETA_DEG)))
-                                        yW = Math.Abs(YA * Math.Sin(RAD(FINO.THETA_DEG)))
+                                        xW = Math.Abs(XA * Math.Cos(ToRadians(FINO.THETA_DEG)))
+                                        yW = Math.Abs(YA * Math.Sin(ToRadians(FINO.THETA_DEG)))
                                         SP.xWidth(i) = Math.Max(SP.xWidth(i), xW)
                                         SP.yWidth(i) = Math.Max(SP.yWidth(i), yW)
                                     Else
 
-                                        Dim Theta0 As Double = RAD(FINO.THETA_DEG)
+                                        Dim Theta0 As Double = ToRadians(FINO.THETA_DEG)
                                         Dim Theta As Double = 2 * Math.PI / MyFIN.NPLATES
                                         Dim Ff As Double
                                         Dim [iF] As Integer
@@ -575,13 +575,13 @@ Partial Module MOD_PileSettlementAnalysis
                                 Dim xW As Double
                                 Dim yW As Double
                                 DPE = 2 * DPE + SP.D_Shaft(i)
-                                xW = Math.Abs(DPE * Math.Cos(RAD(H.MyFin.THETA_DEG)))
-                                yW = Math.Abs(DPE * Math.Sin(RAD(H.MyFin.THETA_DEG)))
+                                xW = Math.Abs(DPE * Math.Cos(ToRadians(H.MyFin.THETA_DEG)))
+                                yW = Math.Abs(DPE * Math.Sin(ToRadians(H.MyFin.THETA_DEG)))
                                 SP.xWidth(i) = Math.Max(SP.xWidth(i), xW)
                                 SP.yWidth(i) = Math.Max(SP.yWidth(i), yW)
                             Else
 
-                                Dim Theta0 As Double = RAD(H.MyFin.THETA_DEG)
+                                Dim Theta0 As Double = ToRadians(H.MyFin.THETA_DEG)
                                 Dim Theta As Double = 2 * Math.PI / MyFIN.NPLATES
                                 Dim Ff As Double
                                 Dim [iF] As Integer

@@ -347,10 +347,10 @@ Partial Module MOD_PileSettlementAnalysis
             Dim ShearSurfaceEl As Double
             ' A vertical pile takes the ground surface at p.X. Otherwise the pile line is
             ' intersected with the stage, and no intersection gives 0.
-            If Math.Round(Math.Sin(RAD(HP.Angle)), 2) = 1 Then
+            If Math.Round(Math.Sin(ToRadians(HP.Angle)), 2) = 1 Then
                 ShearSurfaceEl = Y_SurfaceGeneral(MyN, p.X, DS)
             Else
-                Dim MyM As Double = Math.Tan(RAD(HP.Angle))
+                Dim MyM As Double = Math.Tan(ToRadians(HP.Angle))
                 Dim OutX As Double, OutY As Double
                 If Not Find_Line_StageIntersection(True, p.X, p.Z, MyM, DS.Stages(MyN), OutX, OutY) Then Return 0
                 ShearSurfaceEl = OutY
@@ -379,8 +379,8 @@ Partial Module MOD_PileSettlementAnalysis
             Do While sa > 0
                 Dim MySoil As New Soil
                 'SIMPLY TREATS AS HELICAL PLATE
-                X = X + dZ * Math.Cos(RAD(HP.Angle))
-                Y = Y + dZ * Math.Sin(RAD(HP.Angle))
+                X = X + dZ * Math.Cos(ToRadians(HP.Angle))
+                Y = Y + dZ * Math.Sin(ToRadians(HP.Angle))
                 MySoil = SoilAt_XYZ(MyN, X, Y, DS, P3.Borings(DS.BoringIndex), MySoils, tempUserCode, True, DS.UseCustomLineMode, False, False, P3)
 
 

@@ -117,8 +117,8 @@ Partial Module MOD_PileSettlementAnalysis
             ' HP.Y. Every POS formula pairs X with MyY, Z with MyX and Y with MyZ, so keep that
             ' pairing. With Angle = 90 and Lfree + Lfix = 10, MyX = HP.Z - 10, MyY = HP.X and MyZ
             ' = HP.Y.
-            Dim MyY As Double = (HP.X - (HP.Lfree + HP.Lfix) * Cos(HP.Angle * PI / 180) * Cos(RAD(HP.AnglePlan)))
-            Dim MyZ As Double = (HP.Y - (HP.Lfree + HP.Lfix) * Cos(HP.Angle * PI / 180) * Sin(RAD(HP.AnglePlan)))
+            Dim MyY As Double = (HP.X - (HP.Lfree + HP.Lfix) * Cos(HP.Angle * PI / 180) * Cos(ToRadians(HP.AnglePlan)))
+            Dim MyZ As Double = (HP.Y - (HP.Lfree + HP.Lfix) * Cos(HP.Angle * PI / 180) * Sin(ToRadians(HP.AnglePlan)))
 
             Dim PYinterp As Integer = 10
 
@@ -368,8 +368,8 @@ Partial Module MOD_PileSettlementAnalysis
 
             'set up terms for determing cylinders'
             Dim MyX As Double = (HP.Z - (HP.Lfree + HP.Lfix) * Sin(HP.Angle * PI / 180))
-            Dim MyY As Double = (HP.X - (HP.Lfree + HP.Lfix) * Cos(HP.Angle * PI / 180) * Cos(RAD(HP.AnglePlan)))
-            Dim MyZ As Double = (HP.Y - (HP.Lfree + HP.Lfix) * Cos(HP.Angle * PI / 180) * Sin(RAD(HP.AnglePlan)))
+            Dim MyY As Double = (HP.X - (HP.Lfree + HP.Lfix) * Cos(HP.Angle * PI / 180) * Cos(ToRadians(HP.AnglePlan)))
+            Dim MyZ As Double = (HP.Y - (HP.Lfree + HP.Lfix) * Cos(HP.Angle * PI / 180) * Sin(ToRadians(HP.AnglePlan)))
 
             Dim PYinterp As Integer = 10
 

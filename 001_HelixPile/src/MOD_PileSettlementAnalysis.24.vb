@@ -23,15 +23,15 @@ Partial Module MOD_PileSettlementAnalysis
             ' yA from HP.X and compared with X, zA from HP.Y and compared with Y. The point lies
             ' (Lfree + Lfix) back along the pile axis, with Angle and AnglePlan in degrees. For
             ' example, Angle = 90 and Lfree + Lfix = 2 give xA = Z - 2 and yA ≈ X.
-            Dim yA As Double = HP.X - (HP.Lfree + HP.Lfix) * Math.Cos(HP.Angle * Math.PI / 180) * Math.Cos(RAD(HP.AnglePlan))
-            Dim zA As Double = HP.Y - (HP.Lfree + HP.Lfix) * Math.Cos(RAD(HP.Angle)) * Math.Sin(RAD(HP.AnglePlan))
+            Dim yA As Double = HP.X - (HP.Lfree + HP.Lfix) * Math.Cos(HP.Angle * Math.PI / 180) * Math.Cos(ToRadians(HP.AnglePlan))
+            Dim zA As Double = HP.Y - (HP.Lfree + HP.Lfix) * Math.Cos(ToRadians(HP.Angle)) * Math.Sin(ToRadians(HP.AnglePlan))
 
             Dim tipLIDX As Integer
             'HP.Location of the MyPlates in the main HP MyPlates array
 
             Dim noPoints As Integer = 10
             Dim noPointsSS As Integer = 10
-            Dim yInput(Mod_Math.Maxy_c2) As Double
+            Dim yInput(GeometryHelpers.Maxy_c2) As Double
 
             '----Define the Tip Plates Nonlinear Response
             Dim numb As Integer = 0 'Take the Tip Pile Section as the Average section.
@@ -79,10 +79,10 @@ Partial Module MOD_PileSettlementAnalysis
 
 
             'Return Plate Reponse to Main Object.
-            Mod_Math.Array_Copy(AddTipRes(0).P, HRES.MyTipPlate.MyPY(MyN).P, -1)
+            GeometryHelpers.Array_Copy(AddTipRes(0).P, HRES.MyTipPlate.MyPY(MyN).P, -1)
             ' The tip curve is stored on the tip plate for this index MyN before the shaft is
             ' processed, so later readers of MyPY(MyN) see the final tip response.
-            Mod_Math.Array_Copy(AddTipRes(0).y, HRES.MyTipPlate.MyPY(MyN).y, -1)
+            GeometryHelpers.Array_Copy(AddTipRes(0).y, HRES.MyTipPlate.MyPY(MyN).y, -1)
 
             'Includes all StressPoints in the ShaftResponse.
             'Stresspoints > PER points
@@ -241,7 +241,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' The iteration works with positive displacements; in tension the settlements are
             ' negated afterwards, so uplift is reported as negative y.
             If OptPerformTension = True Then
-                Mod_Math.Array_Multiply(HRES.PYresponse(MyN).y, -1)
+                GeometryHelpers.Array_Multiply(HRES.PYresponse(MyN).y, -1)
             End If
 
         End Sub 'PerforrmSettlementAnalysis_PlateMode
@@ -261,8 +261,8 @@ Partial Module MOD_PileSettlementAnalysis
                                                       ByRef HRES As HelicalPileResults)
             'Analysis point distance data
             Dim xA As Double = HP.Z - (HP.Lfree + HP.Lfix) * Math.Sin(HP.Angle * Math.PI / 180)
-            Dim yA As Double = HP.X - (HP.Lfree + HP.Lfix) * Math.Cos(HP.Angle * Math.PI / 180) * Math.Cos(RAD(HP.AnglePlan))
-            Dim zA As Double = HP.Y - (HP.Lfree + HP.Lfix) * Math.Cos(RAD(HP.Angle)) * Math.Sin(RAD(HP.AnglePlan))
+            Dim yA As Double = HP.X - (HP.Lfree + HP.Lfix) * Math.Cos(HP.Angle * Math.PI / 180) * Math.Cos(ToRadians(HP.AnglePlan))
+            Dim zA As Double = HP.Y - (HP.Lfree + HP.Lfix) * Math.Cos(ToRadians(HP.Angle)) * Math.Sin(ToRadians(HP.AnglePlan))
 
             Dim tipLIDX As Integer = 3
             'HP.Location of the MyPlates in the main HP MyPlates array
@@ -311,8 +311,8 @@ Partial Module MOD_PileSettlementAnalysis
 
 
             'Return Plate Reponse to Main Object.
-            Mod_Math.Array_Copy(AddTipRes(0).P, HRES.MyTipPlate.MyPY(MyN).P, -1)
-            Mod_Math.Array_Copy(AddTipRes(0).y, HRES.MyTipPlate.MyPY(MyN).y, -1)
+            GeometryHelpers.Array_Copy(AddTipRes(0).P, HRES.MyTipPlate.MyPY(MyN).P, -1)
+            GeometryHelpers.Array_Copy(AddTipRes(0).y, HRES.MyTipPlate.MyPY(MyN).y, -1)
 
             'Includes all StressPoints in the ShaftResponse.
             'Stresspoints > PER points

@@ -227,7 +227,7 @@ Partial Module MOD_PileSettlementAnalysis
             If OptConsiderOCR = True Then
                 ' y is resized to the new P length only when a value was inserted. y holds only
                 ' zeros at this point, so clearing it loses nothing.
-                If Mod_Math.Array_InsertSequenceValue(PY.P, PPastMax) >= 0 Then
+                If GeometryHelpers.Array_InsertSequenceValue(PY.P, PPastMax) >= 0 Then
                     ReDim PY.y(PY.P.GetUpperBound(0))
                 End If
             End If
@@ -733,8 +733,8 @@ Partial Module MOD_PileSettlementAnalysis
                 ' degrees from horizontal, and AnglePlan sets the plan direction. With Angle=90
                 ' and a length of 10, Zbot is Z-10 and Xbot and Ybot are essentially X and Y.
                 Zbot = HP.Z - (HP.Lfree + HP.Lfix) * Sin(HP.Angle * PI / 180)
-                Xbot = HP.X - (HP.Lfree + HP.Lfix) * Cos(HP.Angle * PI / 180) * Cos(Mod_Math.RAD(HP.AnglePlan))
-                Ybot = HP.Y - (HP.Lfree + HP.Lfix) * Cos(HP.Angle * PI / 180) * Sin(Mod_Math.RAD(HP.AnglePlan))
+                Xbot = HP.X - (HP.Lfree + HP.Lfix) * Cos(HP.Angle * PI / 180) * Cos(GeometryHelpers.ToRadians(HP.AnglePlan))
+                Ybot = HP.Y - (HP.Lfree + HP.Lfix) * Cos(HP.Angle * PI / 180) * Sin(GeometryHelpers.ToRadians(HP.AnglePlan))
 
                 ' Dbot is the distance from the last plate in MyPlates to the pile bottom.
                 Dbot = Sqrt(((HP.MyPlates(i2).X) - (Xbot)) ^ 2 + ((HP.MyPlates(i2).Z) - (Zbot)) ^ 2)

@@ -34,8 +34,8 @@ Partial Module MOD_PileSettlementAnalysis
             ' The Y-axis check reuses the X-axis routine: moments and shears are swapped so the
             ' original Myy and Vy are checked as if they were Mx and Vx. This is why McapYY below
             ' reads the McapX fields of CCYY.
-            Mod_Math.SwapValues(BMLYY(0).Mx, BMLYY(0).Myy)
-            Mod_Math.SwapValues(BMLYY(0).Vx, BMLYY(0).Vy)
+            GeometryHelpers.SwapValues(BMLYY(0).Mx, BMLYY(0).Myy)
+            GeometryHelpers.SwapValues(BMLYY(0).Vx, BMLYY(0).Vy)
             BMLYY(0).Mx = Math.Round(BMLYY(0).Mx, Project3D.GeneralInfo.RoundM)
             BMLYY(0).Myy = Math.Round(BMLYY(0).Myy, Project3D.GeneralInfo.RoundM)
             If BMLYY(0).Vx = 0 Then BMLYY(0).Vx = 0.001
@@ -495,13 +495,13 @@ Partial Module MOD_PileSettlementAnalysis
                 MyXL.Add_SimpleEqual("Nominal mechanical capacity P","mech", Math.Round(TcapqF,Project3D.GeneralInfo.RoundF) ,Project3D.GeneralInfo.UnitF)
                 rTL = SC.Rtb
                 rTL= HAA.MyTB.AllSTR
-                MyXL.Add_SimpleEqual("Design stress factor "&Mod_Math.GREEK_ALPHA,"des", Math.Round(rTL,3) ," defined at helical section.")
+                MyXL.Add_SimpleEqual("Design stress factor "&GeometryHelpers.GREEK_ALPHA,"des", Math.Round(rTL,3) ," defined at helical section.")
                 ' The factor is capped at 1 so it can only reduce capacity. For example, Qy 100
                 ' and factor 0.6 give 60, which lowers an allowable of 80 to 60. Neither allowable
                 ' nor ultimate is ever raised.
                 rTL = Math.Min(rTL, 1)
                 TcapS = rTL * HA.QyMechanical
-                MyXL.Add_TwoParameterMultiply("Design mechanical capacity P","CAP.MECH.DES", Mod_Math.GREEK_ALPHA,"des","P","mech" ,Math.Round(TcapS,Project3D.GeneralInfo.RoundF) ,Project3D.GeneralInfo.UnitF)
+                MyXL.Add_TwoParameterMultiply("Design mechanical capacity P","CAP.MECH.DES", GeometryHelpers.GREEK_ALPHA,"des","P","mech" ,Math.Round(TcapS,Project3D.GeneralInfo.RoundF) ,Project3D.GeneralInfo.UnitF)
                 If  TcapS < RES.PallSTR(MyN)
                     MyXL.Add_SimpleText("Structural pile capacity controlled from mechanical strength.")
                     MyXL.Add_SimpleEqual("P","DES.STR", Math.Round(TcapS,Project3D.GeneralInfo.RoundF) ,Project3D.GeneralInfo.UnitF)

@@ -256,7 +256,7 @@ Partial Module MOD_PileSettlementAnalysis
                         MyXML.Add_SimpleText("For this reason, tensile capacity of reinforcement added to standard capacity")
 
                         Dim NetTensCap As Double = CSEC.ReturnTotalprestressTensionCap()
-                        MyXML.Add_TwoParameterMultiply("R", "TN.PRESTRESSED", Mod_Math.GREEK_ALPHA, "y", "R", "PR.ULT.TENSION", Math.Round(NetTensCap * NoPrestressing, MyI.RoundF), MyI.UnitF & " net available ultimate prestress capacity")
+                        MyXML.Add_TwoParameterMultiply("R", "TN.PRESTRESSED", GeometryHelpers.GREEK_ALPHA, "y", "R", "PR.ULT.TENSION", Math.Round(NetTensCap * NoPrestressing, MyI.RoundF), MyI.UnitF & " net available ultimate prestress capacity")
                         NetTensCap *= NoPrestressing
                         A = A + NetTensCap
 

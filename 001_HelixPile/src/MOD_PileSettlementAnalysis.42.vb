@@ -286,7 +286,7 @@ myerror:
             'interaction between pile 1 and pile 2
             Dim D1 As Double = P1.GetDiameterBasic(0, MyI) * 6
             Dim D2 As Double = P2.GetDiameterBasic(0, MyI) * 6
-            Dim Ainter As Double = Mod_Math.Area_InteresectionCircles(D1, D2, P1.X, P1.Y, P2.X, P2.Y)
+            Dim Ainter As Double = GeometryHelpers.Area_InteresectionCircles(D1, D2, P1.X, P1.Y, P2.X, P2.Y)
             If Ainter = 0 Then Return 1.0R
             Dim A2 As Double = Math.PI / 4 * (D2 ^ 2)
             Dim dx As Double = (A2 - Ainter) / A2
@@ -314,18 +314,18 @@ myerror:
             ' cos(Angle), where 90 means vertical, and it is applied against the AnglePlan
             ' direction. A length of 10 at 60 degrees shifts the tip 5.
             If P1.MyPile.MyPile.Angle <> 90 Then
-                Dim Lx As Double = -P1.MyPile.MyPile.GetLength() * Math.Cos(RAD(P1.MyPile.MyPile.Angle))
-                X1 += Lx * Math.Cos(RAD(P1.MyPile.MyPile.AnglePlan))
-                Y1 += Lx * Math.Sin(RAD(P1.MyPile.MyPile.AnglePlan))
+                Dim Lx As Double = -P1.MyPile.MyPile.GetLength() * Math.Cos(ToRadians(P1.MyPile.MyPile.Angle))
+                X1 += Lx * Math.Cos(ToRadians(P1.MyPile.MyPile.AnglePlan))
+                Y1 += Lx * Math.Sin(ToRadians(P1.MyPile.MyPile.AnglePlan))
             End If
             Dim X2 As Double = P2.MyPile.MyPile.X
             Dim Y2 As Double = P2.MyPile.MyPile.Y
             If P2.MyPile.MyPile.Angle <> 90 Then
-                Dim Lx As Double = -P2.MyPile.MyPile.GetLength() * Math.Cos(RAD(P2.MyPile.MyPile.Angle))
-                X2 += Lx * Math.Cos(RAD(P2.MyPile.MyPile.AnglePlan))
-                Y2 += Lx * Math.Sin(RAD(P2.MyPile.MyPile.AnglePlan))
+                Dim Lx As Double = -P2.MyPile.MyPile.GetLength() * Math.Cos(ToRadians(P2.MyPile.MyPile.Angle))
+                X2 += Lx * Math.Cos(ToRadians(P2.MyPile.MyPile.AnglePlan))
+                Y2 += Lx * Math.Sin(ToRadians(P2.MyPile.MyPile.AnglePlan))
             End If
-            Dim Ainter As Double = Mod_Math.Area_InteresectionCircles(D1, D2, X1, Y1, X2, Y2)
+            Dim Ainter As Double = GeometryHelpers.Area_InteresectionCircles(D1, D2, X1, Y1, X2, Y2)
 
             If Ainter = 0 Then Return 1.0R
             Dim A2 As Double = Math.PI / 4 * (D2 ^ 2)
@@ -375,7 +375,7 @@ myerror:
             'interaction between pile 1 and pile 2
             Dim D1 As Double = P1.GetBearingDiameterBasic(0, MyI) * 6
             Dim D2 As Double = P2.GetBearingDiameterBasic(0, MyI) * 6
-            Dim Ainter As Double = Mod_Math.Area_InteresectionCircles(D1, D2, P1.X, P1.Y, P2.X, P2.Y)
+            Dim Ainter As Double = GeometryHelpers.Area_InteresectionCircles(D1, D2, P1.X, P1.Y, P2.X, P2.Y)
             If Ainter = 0 Then Return 1.0R
             Dim A2 As Double = Math.PI / 4 * (D2 ^ 2)
             Dim dx As Double = (A2 - Ainter) / A2

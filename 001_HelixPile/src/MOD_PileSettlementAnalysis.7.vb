@@ -142,7 +142,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Pile_Torque_Shaft_Total += FI
             Next
 
-            Dim ALPHA As Double = RAD(HRES.MyTipPlate.MySL(MyN).FR)
+            Dim ALPHA As Double = ToRadians(HRES.MyTipPlate.MySL(MyN).FR)
             Dim C0 As Double = HRES.MyTipPlate.MySL(MyN).c * DS.ProjectInfo.ConvC
 
             Dim D0 As Double = HA.Dp * i
@@ -180,7 +180,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' cubed is subtracted.
                 CR0 = DS.ProjectInfo.ConvC * HRES.MyPlates(I0).MySL(MyN).c * ((HRES.MyPlates(I0).D * i) ^ 3 - (D0) ^ 3) / 6
 
-                TC0 = HRES.MyPlates(I0).V_SVE(MyN) * ALPHAb * (Math.Tan(RAD(HRES.MyPlates(I0).MySL(MyN).FR) * 2 / 3) * ((HRES.MyPlates(I0).D * i) ^ 3 - (D0) ^ 3)) / 6
+                TC0 = HRES.MyPlates(I0).V_SVE(MyN) * ALPHAb * (Math.Tan(ToRadians(HRES.MyPlates(I0).MySL(MyN).FR) * 2 / 3) * ((HRES.MyPlates(I0).D * i) ^ 3 - (D0) ^ 3)) / 6
                 TA0 += TC0
                 CA0 += CR0
             Next
@@ -214,7 +214,7 @@ Partial Module MOD_PileSettlementAnalysis
             If HRES.MyPlates(0).MySL(MyN).FR > 0 Then
                 ' For example, 30 degrees gives 1.8.
                 Dim PG As Double = 0.06 * HRES.MyPlates(0).MySL(MyN).FR 'DEGREES
-                Dim NQ As Double = MOD_BearingCapacityFactors.BearingCapacityFactors.Vesic_Nq(RAD(HRES.MyPlates(0).MySL(MyN).FR))
+                Dim NQ As Double = MOD_BearingCapacityFactors.BearingCapacityFactors.Vesic_Nq(ToRadians(HRES.MyPlates(0).MySL(MyN).FR))
                 QB2 = 1 / 12 * PG * n0 * NQ * HRES.MyPlates(0).V_SVE(MyN) * (D8 - D0) * (2 * D8 - D0) * HRES.MyPlates(0).T * i
             End If
 

@@ -156,7 +156,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim PILEx As Double = 0.0#
                         ' No neighbouring piles are considered here, so PILEx stays 0. The soil
                         ' passed in is the first layer of the stage's temporary user code.
-                        FloodLoadCalculatorASCE7.CalculateFloodPressuresOnPileElement(DS, MyN, SP, SP.X, SP.Y, RAD(SP.AnglePlan), RES, myUS.S(0),
+                        FloodLoadCalculatorASCE7.CalculateFloodPressuresOnPileElement(DS, MyN, SP, SP.X, SP.Y, ToRadians(SP.AnglePlan), RES, myUS.S(0),
                                         FlowActive, MyCloadQ, False, False, RES.MyXML(MyN),
                                        Vflow, myFlowANG, PILEx)
                     End If
@@ -212,7 +212,7 @@ Partial Module MOD_PileSettlementAnalysis
                     PILEx = ClearDistanceBetweenPilesForWaterFlow(SP, iSP, F.Piles, DS.ProjectInfo, FlowAngleRAD)
                 End If
 
-                FloodLoadCalculatorASCE7.CalculateFloodPressuresOnPileElement(DS, MyN, SP, SP.X, SP.Y, RAD(SP.AnglePlan), RES, TempUserCode.S(0),
+                FloodLoadCalculatorASCE7.CalculateFloodPressuresOnPileElement(DS, MyN, SP, SP.X, SP.Y, ToRadians(SP.AnglePlan), RES, TempUserCode.S(0),
                                                                     isFLOWcheckingThrust, myCLQload, False, False, RES.MyXML(MyN),
                                                                     Vflow, myFlowANG, PILEx)
             End If
@@ -242,7 +242,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' flares out by angShapeDEG on each side over a length of H*D. For example,
                     ' D=0.5 at 30 degrees gives a length of 15 and a far half-width of
                     ' 0.25+15*tan(30)=8.91.
-                    aY(1) = aY(0) + H * D * Math.Tan(RAD(angShapeDEG))
+                    aY(1) = aY(0) + H * D * Math.Tan(ToRadians(angShapeDEG))
                     aY(2) = -aY(1)
                     aY(3) = -aY(0)
 
@@ -254,11 +254,11 @@ Partial Module MOD_PileSettlementAnalysis
                         ' The shape is rotated about the local origin first and only then moved to
                         ' the other pile's position. Reversing this order would rotate it about
                         ' the global origin. The rotation is skipped when the angle is 0.
-                        Mod_Math.Rotate_CoordinatesMult(aX, aY, MiX, MiY, AngFlowRad)
+                        GeometryHelpers.Rotate_CoordinatesMult(aX, aY, MiX, MiY, AngFlowRad)
                     End If
                     MiX = L(ii).MyPile.X
                     MiY = CDbl(L(ii).MyPile.Y)
-                    Mod_Math.Move_Coordinates(aX, aY, MiX, MiY)
+                    GeometryHelpers.Move_Coordinates(aX, aY, MiX, MiY)
 
                     ' The function returns True on the first pile whose trapezoid contains this
                     ' pile's point. An empty list, or a list holding only this pile, returns

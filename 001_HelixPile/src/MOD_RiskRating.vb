@@ -137,7 +137,7 @@ Module MOD_RiskRatingClass
             Dim weightSum As Double
 
             ''Sum of weight vector
-            weightSum = Mod_Math.ArraySum(Weight)
+            weightSum = GeometryHelpers.ArraySum(Weight)
 
             'Geological Complexity
             percTemp = Weight(0)

@@ -668,7 +668,7 @@ Module MOD_SPT
                 TZ(i) = SPA.Lamda_Ave(MyTempSoil.SoilType)
                 Apile(i) = TZ(i) * Fast(i) * SPA.Lamda  'assume N=SHear strength
 
-                MyXL.Add_ThreeParameterMultiply("q", "depth." & CStr(Math.Round(Depth(i), 3)), Mod_Math.GREEK_Lamda, "soil", "N", "SPT", Mod_Math.GREEK_Lamda, "", Math.Round(TZ(i), 3), Math.Round(Fast(i), 3), Math.Round(SPA.Lamda, 4), Math.Round(Apile(i), 3), Project3D.GeneralInfo.UnitS)
+                MyXL.Add_ThreeParameterMultiply("q", "depth." & CStr(Math.Round(Depth(i), 3)), GeometryHelpers.GREEK_Lamda, "soil", "N", "SPT", GeometryHelpers.GREEK_Lamda, "", Math.Round(TZ(i), 3), Math.Round(Fast(i), 3), Math.Round(SPA.Lamda, 4), Math.Round(Apile(i), 3), Project3D.GeneralInfo.UnitS)
 
                 If SPA.UseQmax(MyTempSoil.SoilType) Then
                     If SPA.Qmax(MyTempSoil.SoilType) < Apile(i) Then
@@ -1119,7 +1119,7 @@ L0:
                         If Find_VALatX(SPTx, Fx, nn1, FRnew, 0) Then
                             FR = FRnew
                             If IsRad Then
-                                FR = RAD(FR)
+                                FR = ToRadians(FR)
                             End If
                         End If
 
@@ -1152,7 +1152,7 @@ L0:
                 If Find_VALatX(SPTx, Fx, nn1, FRnew, 0) Then
                     FR = FRnew
                     If IsRad Then
-                        FR = RAD(FR)
+                        FR = ToRadians(FR)
                     End If
                 End If
 

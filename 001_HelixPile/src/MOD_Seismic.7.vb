@@ -45,8 +45,8 @@ Partial Module MOD_Seismic
                     tempECHO &= MySpaceS & "*     Soil seismic surcharge at bottom EQK.bot= 0.4 x Feqk x / H = 0.4 x " & Math.Round(FEQ, 3) & "/" & Math.Round(H, 3) & " = " & Math.Round(0.4 * FEQ / H, 3) & MyI.UnitS & vbCrLf
                     If OptRecordXML Then
                         MyXML.Add_SimpleText("Redistribute M-O soil induced seismic pressures as an inverted trapezoid with centroid at 60% of H:")
-                        MyXML.Add_TwoParameterFraction(Mod_Math.GREEK_DELTA_CAP & "EQ", "top", "1.6 F", "eqk", "H", "wall", Math.Round(0.8 * myak, 3), MyI.UnitS & " (M-O soil seismic pressure at top)")
-                        MyXML.Add_TwoParameterFraction(Mod_Math.GREEK_DELTA_CAP & "EQ", "bot", "0.4 F", "eqk", "H", "wall", Math.Round(0.4 * FEQ / H, 3), MyI.UnitS & " (M-O soil Seismic pressure at top)")
+                        MyXML.Add_TwoParameterFraction(GeometryHelpers.GREEK_DELTA_CAP & "EQ", "top", "1.6 F", "eqk", "H", "wall", Math.Round(0.8 * myak, 3), MyI.UnitS & " (M-O soil seismic pressure at top)")
+                        MyXML.Add_TwoParameterFraction(GeometryHelpers.GREEK_DELTA_CAP & "EQ", "bot", "0.4 F", "eqk", "H", "wall", Math.Round(0.4 * FEQ / H, 3), MyI.UnitS & " (M-O soil Seismic pressure at top)")
                     End If
                     For i = iSUR To nBase
                         'calculate horizontal surcharge projected
@@ -68,8 +68,8 @@ Partial Module MOD_Seismic
                     tempECHO &= MySpaceS & "*     Seismic pressures below bottom set to zero. " & vbCrLf
                     If OptRecordXML Then
                         MyXML.Add_SimpleText("Redistribute M-O soil induced seismic pressures as an inverted trapezoid with centroid at 60% of H:")
-                        MyXML.Add_TwoParameterFraction(Mod_Math.GREEK_DELTA_CAP & "EQ", "top", "1.6 F", "eqk", "H", "exc", Math.Round(0.8 * myak, 3), MyI.UnitS & " (M-O soil seismic pressure at top)")
-                        MyXML.Add_TwoParameterFraction(Mod_Math.GREEK_DELTA_CAP & "EQ", "bot", "0.4 F", "eqk", "H", "exc", Math.Round(0.4 * FEQ / H, 3), MyI.UnitS & " (M-O soil Seismic pressure at top)")
+                        MyXML.Add_TwoParameterFraction(GeometryHelpers.GREEK_DELTA_CAP & "EQ", "top", "1.6 F", "eqk", "H", "exc", Math.Round(0.8 * myak, 3), MyI.UnitS & " (M-O soil seismic pressure at top)")
+                        MyXML.Add_TwoParameterFraction(GeometryHelpers.GREEK_DELTA_CAP & "EQ", "bot", "0.4 F", "eqk", "H", "exc", Math.Round(0.4 * FEQ / H, 3), MyI.UnitS & " (M-O soil Seismic pressure at top)")
                     End If
                     For i = iSUR To nBase
                         'calculate horizontal surcharge projected
@@ -112,7 +112,7 @@ Partial Module MOD_Seismic
                     End If
                     If OptRecordXML Then
                         MyXML.Add_SimpleText("Redistribute M-O soil induced seismic pressures as an inverted trapezoid defined by user:")
-                        MyXML.Add_TwoParameterFraction(Mod_Math.GREEK_DELTA_CAP & "EQ", "top", "2 " & Math.Round(myLoadPercTop, 3) & "% F", "eqk", "100 H", "wall", Math.Round(myak, 3), MyI.UnitS & " (M-O soil seismic pressure at top)")
+                        MyXML.Add_TwoParameterFraction(GeometryHelpers.GREEK_DELTA_CAP & "EQ", "top", "2 " & Math.Round(myLoadPercTop, 3) & "% F", "eqk", "100 H", "wall", Math.Round(myak, 3), MyI.UnitS & " (M-O soil seismic pressure at top)")
                         MyXML.Add_OneParameterMergeTwoParameterFraction("EQ", "bot", "- EQ", "top", "-", "2 F", "eqk", "H", "wall", Math.Round(myaki, 3), MyI.UnitS)
                     End If
                     For i = iSUR To nBase
@@ -136,7 +136,7 @@ Partial Module MOD_Seismic
                     tempECHO &= MySpaceS & "*     Seismic pressures below bottom set to zero. " & vbCrLf
                     If OptRecordXML Then
                         MyXML.Add_SimpleText("Redistribute M-O soil induced seismic pressures as an inverted trapezoid defined by user:")
-                        MyXML.Add_TwoParameterFraction(Mod_Math.GREEK_DELTA_CAP & "EQ", "top", "2 " & Math.Round(myLoadPercTop, 3) & "% F", "eqk", "100 H", "exc", Math.Round(myak, 3), MyI.UnitS & " (M-O soil seismic pressure at top)")
+                        MyXML.Add_TwoParameterFraction(GeometryHelpers.GREEK_DELTA_CAP & "EQ", "top", "2 " & Math.Round(myLoadPercTop, 3) & "% F", "eqk", "100 H", "exc", Math.Round(myak, 3), MyI.UnitS & " (M-O soil seismic pressure at top)")
                         MyXML.Add_OneParameterMergeTwoParameterFraction("EQ", "bot", "- EQ", "top", "-", "2 F", "eqk", "H", "exc", Math.Round(myaki, 3), MyI.UnitS)
                     End If
                     For i = iSUR To nBase

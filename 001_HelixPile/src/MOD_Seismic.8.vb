@@ -326,7 +326,7 @@ Partial Module MOD_Seismic
         End Function
         Public Shared Function Tunnel_StrainEap(ByRef Vp As Double, ByRef Cp As Double, ByRef ap As Double, ByRef R As Double,
                                     ByVal IncidenceAngleDEG As Double) As Double
-            Dim Inc As Double = Mod_Math.RAD(IncidenceAngleDEG)
+            Dim Inc As Double = GeometryHelpers.ToRadians(IncidenceAngleDEG)
             ' At zero incidence this reduces to Vp/Cp, since the curvature term is multiplied by
             ' sin(Inc).
             Return (Vp / Cp) * (Math.Cos(Inc) ^ 2) + R * ap * Math.Sin(Inc) * (Math.Cos(Inc) ^ 2) / (Cp ^ 2)
@@ -334,14 +334,14 @@ Partial Module MOD_Seismic
         Public Shared Function Tunnel_StrainEas(ByRef Vs As Double, ByRef Cs As Double, ByRef as1 As Double, ByRef R As Double,
                                   ByVal IncidenceAngleDEG As Double) As Double
             'Returns the axial strain, ea_s, of the seismic-induced tunnel deformation (Kouretzis, PhD 2012)
-            Dim Inc As Double = Mod_Math.RAD(IncidenceAngleDEG)
+            Dim Inc As Double = GeometryHelpers.ToRadians(IncidenceAngleDEG)
             ' At 90 deg incidence both terms vanish because each carries cos(Inc).
             Return (Vs / Cs) * Math.Sin(Inc) * Math.Cos(Inc) + R * as1 * (Math.Cos(Inc) ^ 3) / (Cs ^ 2)
         End Function
         Public Shared Function Tunnel_StrainEapMax(ByRef Vp As Double, ByRef Cp As Double, ByRef ap As Double, ByRef R As Double,
                                   ByVal IncidenceAngleDEG As Double) As Double
             Dim Inc As Double 'radians
-            Inc = Mod_Math.RAD(IncidenceAngleDEG)
+            Inc = GeometryHelpers.ToRadians(IncidenceAngleDEG)
             ' Envelope over all incidence angles, so the angle argument has no effect on the
             ' result.
             Return Vp / Cp + 0.385 * R * ap / (Cp ^ 2)
@@ -350,7 +350,7 @@ Partial Module MOD_Seismic
                                   ByVal IncidenceAngleDEG As Double) As Double
             'Returns the axial strain, ea_s, of the seismic-induced tunnel deformation (Kouretzis, PhD 2012)
             Dim Inc As Double 'radians
-            Inc = Mod_Math.RAD(IncidenceAngleDEG)
+            Inc = GeometryHelpers.ToRadians(IncidenceAngleDEG)
             Return (Vs / (2 * Cs)) + (R * as1 / (Cs ^ 2))
         End Function
         Public Shared Function Tunnel_CurvatureDistortion(ByRef D As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double

@@ -35,7 +35,7 @@ Partial Module MOD_Seismic
 
                 Dim tempP As New Node3D
 
-                Dim ANGLE_NODE1 As Double = Mod_Math.FindAnglefromX(
+                Dim ANGLE_NODE1 As Double = GeometryHelpers.FindAnglefromX(
                                             ST.EQ_ax, ST.EQ_ay, 0, 0)
                 Dim ANGLE_WALL As Double = MyW.RES.xAxisRAD
                 Rotate_Coordinates(ST.EQ_ax, ST.EQ_ay, 0, 0, ANGLE_WALL - ANGLE_NODE1)
@@ -190,7 +190,7 @@ Partial Module MOD_Seismic
                                     ' function returns Object, hence the conversion.
                                     Kae = CType(Seismic_ReturnAverageKaAngle(MyN, ST, MyW, DR_SIDE), Double)
                                     If OptRecordXML Then
-                                        MyXML.Add_SimpleEqual("Irregular surface approximate surface angle " & Mod_Math.GREEK_ALPHA,
+                                        MyXML.Add_SimpleEqual("Irregular surface approximate surface angle " & GeometryHelpers.GREEK_ALPHA,
                                                               "sur", Math.Round(Kae * 180 / PI, 3), " deg")
                                     End If
                                 End If
@@ -227,7 +227,7 @@ Partial Module MOD_Seismic
                                 If tempB = False Then
                                     Kae = CType(Seismic_ReturnAverageKaAngle(MyN, ST, MyW, DR_SIDE), Double)
                                     If OptRecordXML Then
-                                        MyXML.Add_SimpleEqual("Irregular surface approximate surface angle " & Mod_Math.GREEK_ALPHA,
+                                        MyXML.Add_SimpleEqual("Irregular surface approximate surface angle " & GeometryHelpers.GREEK_ALPHA,
                                                               "sur", Math.Round(Kae * 180 / PI, 3), " deg")
                                     End If
                                 End If

@@ -1,4 +1,4 @@
-Imports HelixPile.Mod_Math
+Imports HelixPile.GeometryHelpers
 
 Partial Module MOD_Seismic
 
@@ -300,7 +300,7 @@ Partial Module MOD_Seismic
                 If OptRecordXML Then
                     With MyXML
                         .Add_SimpleEqual("Seismic force is averaged, total seismic thrust F", "eq.h", Math.Round(VDeqPositive, MyI.RoundF), MyI.UnitF)
-                        .Add_FractionOneByTwo(Mod_Math.GREEK_DELTA_CAP & "EQ", "ave", "F", "eq.h", "", "EL", "surface", "", "- EL", "base", "", Math.Round(PosiveAUeq, 3), MyI.UnitS)
+                        .Add_FractionOneByTwo(GeometryHelpers.GREEK_DELTA_CAP & "EQ", "ave", "F", "eq.h", "", "EL", "surface", "", "- EL", "base", "", Math.Round(PosiveAUeq, 3), MyI.UnitS)
                     End With
                 End If
                 ' This forms a rectangular block: zero above the surface node and the averaged

@@ -260,7 +260,7 @@ Module MOD_StoneColumnAnalyzer
             If MySL.FR > 0 Then
                 ' Power law Eoed·((σ + c·cotφ)/pref)^m. The cohesion term is used only when FR >
                 ' 0, because cot(0) is undefined.
-                Eoeds = MySL.Eoed * ((latStress + MyI.ConvC * MySL.c * cot(RAD(MySL.FR))) / MySL.Pref) ^ MySL.m
+                Eoeds = MySL.Eoed * ((latStress + MyI.ConvC * MySL.c * cot(ToRadians(MySL.FR))) / MySL.Pref) ^ MySL.m
             Else
                 Eoeds = MySL.Eoed * ((latStress + MyI.ConvC * MySL.c * 0) / MySL.Pref) ^ MySL.m
             End If
@@ -276,7 +276,7 @@ Module MOD_StoneColumnAnalyzer
         Function ReturnEoedsRef(ByRef MySL As MODsoils.Soil, ByRef svEFF As Double, ByRef LatStress As Double, ByRef MyI As MODprojectInfo.ProjectInformation) As Double
             Dim _LatStress = (svEFF + LatStress) / 2
             If MySL.FR > 0 Then
-                Return MySL.Eoed * ((_LatStress + MyI.ConvC * MySL.c * cot(RAD(MySL.FR))) / MySL.Pref) ^ MySL.m
+                Return MySL.Eoed * ((_LatStress + MyI.ConvC * MySL.c * cot(ToRadians(MySL.FR))) / MySL.Pref) ^ MySL.m
             Else
                 Return MySL.Eoed * ((_LatStress + MyI.ConvC * MySL.c * 0) / MySL.Pref) ^ MySL.m
             End If
@@ -285,7 +285,7 @@ Module MOD_StoneColumnAnalyzer
             Dim _LatStress = (svEFF + LatStress) / 2
             Dim ErefReturn As Double
             If MySL.FR > 0 Then
-                ErefReturn = MySL.E * ((_LatStress + MyI.ConvC * MySL.c * cot(RAD(MySL.FR))) / MySL.Pref) ^ MySL.m
+                ErefReturn = MySL.E * ((_LatStress + MyI.ConvC * MySL.c * cot(ToRadians(MySL.FR))) / MySL.Pref) ^ MySL.m
             Else
                 ErefReturn = MySL.E * ((_LatStress + MyI.ConvC * MySL.c * 0) / MySL.Pref) ^ MySL.m
 

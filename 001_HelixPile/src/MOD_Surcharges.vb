@@ -380,11 +380,11 @@ Module MOD_Surcharges
         Public Sub Swap_Surcharge_Points()
             Dim iii As Integer
             Dim NN As Integer = (Q.Count - 1)
-            Mod_Math.SwapValues(X1, X2)
+            GeometryHelpers.SwapValues(X1, X2)
             For iii = 0 To NN
-                Mod_Math.SwapValues(Q(iii).Z1, Q(iii).Z2)
-                Mod_Math.SwapValues(Q(iii).qX1, Q(iii).qX2)
-                Mod_Math.SwapValues(Q(iii).qZ1, Q(iii).qZ2)
+                GeometryHelpers.SwapValues(Q(iii).Z1, Q(iii).Z2)
+                GeometryHelpers.SwapValues(Q(iii).qX1, Q(iii).qX2)
+                GeometryHelpers.SwapValues(Q(iii).qZ1, Q(iii).qZ2)
             Next
         End Sub
     End Class

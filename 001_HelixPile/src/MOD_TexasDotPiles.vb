@@ -274,7 +274,7 @@ Module MOD_TexasDotPiles
                 Dim y1 As Double = 3.1500000000000004 * conv
                 Dim x2 As Double = 8
                 Dim y2 As Double = 1.7999999999999998 * conv
-                ReturnVal = Mod_Math.Find_VALinBetweenX(inches, x1, y1, x2, y2)
+                ReturnVal = GeometryHelpers.Find_VALinBetweenX(inches, x1, y1, x2, y2)
                 MyXML.Add_SimpleEqual("t", "f.ult.Salman.HardShale", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " linear interpolation between 2 and 8 inch/100 bpf or more (3 for ultimate value)")
             End If
             Return ReturnVal
@@ -305,7 +305,7 @@ Module MOD_TexasDotPiles
             ElseIf TestRQD = 0 Then
                 ReturnVal = Weval
             Else
-                ReturnVal = Mod_Math.Find_VALinBetweenX(TestRQD, 0, Weval, 100, Hval)
+                ReturnVal = GeometryHelpers.Find_VALinBetweenX(TestRQD, 0, Weval, 100, Hval)
             End If
             MyXML.Add_SimpleEqual("t", "f.ult.Salman.Shale", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS)
             Return ReturnVal
@@ -326,7 +326,7 @@ Module MOD_TexasDotPiles
                         Return HardValue
                     End If
                     Dim testRQD As Double = Math.Max(MyRQD, 0)
-                    Dim ReturnVal As Double = Mod_Math.Find_VALinBetweenX(testRQD, 0, WeVal, 100, HardValue)
+                    Dim ReturnVal As Double = GeometryHelpers.Find_VALinBetweenX(testRQD, 0, WeVal, 100, HardValue)
                     MyXML.Add_SimpleEqual("t", "f.ult.Salman.Shale", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " interpolated based on RQD")
                     Return ReturnVal
                 Case 7 'sandstone
@@ -357,7 +357,7 @@ Module MOD_TexasDotPiles
                 YessksfperSI(1) = 22.7 '1 point extrapolated from curve -22.7 seems to be melitably linear between 8 and 12
                 YessksfperSI(2) = 20.64 'extrapolated from curve
                 Dim exact As Integer = 0
-                Mod_Math.Find_VALatX(Xes, YessksfperSI, inches, ReturnVal, exact)
+                GeometryHelpers.Find_VALatX(Xes, YessksfperSI, inches, ReturnVal, exact)
                 ReturnVal = ReturnVal * conv
                 MyXML.Add_SimpleEqual("q", "point.ult.Salman.Shale.Sandstone", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " interpolated")
             Else
@@ -393,7 +393,7 @@ Module MOD_TexasDotPiles
                 YessksfperSI(1) = 22.7 '1 point extrapolated from curve -22.7 seems to be melitably linear between 8 and 12
                 YessksfperSI(2) = 20.64 'extrapolated from curve
                 Dim exact As Integer = 0
-                Mod_Math.Find_VALatX(Xes, YessksfperSI, inches, ReturnVal, exact)
+                GeometryHelpers.Find_VALatX(Xes, YessksfperSI, inches, ReturnVal, exact)
                 ReturnVal = ReturnVal * conv
                 MyXML.Add_SimpleEqual("q", "point.ult.Salman.Shale.Sandstone", Math.Round(ReturnVal, Project3D.GeneralInfo.RoundF + 1), Project3D.GeneralInfo.UnitS & " interpolated")
                 Return ReturnVal
@@ -418,7 +418,7 @@ Module MOD_TexasDotPiles
                 YessksfperSI(7) = 8
                 Dim exact As Integer = 0
                 Dim ReturnVal As Double
-                Mod_Math.Find_VALatX(Xes, YessksfperSI, inches, ReturnVal, exact)
+                GeometryHelpers.Find_VALatX(Xes, YessksfperSI, inches, ReturnVal, exact)
                 ' The table holds half values: 22.65 at 2 inches doubled is 45.3, the same as the
                 ' plateau for 2 inches or less.
                 ReturnVal = ReturnVal * 2 * conv

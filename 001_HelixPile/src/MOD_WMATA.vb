@@ -380,7 +380,7 @@ Module MOD_WMATA
             XX = MyW.x
             ' The load point is the footing edge rotated by THETA. For example, Bx = 4, By = 2,
             ' THETA = 0 places it 2 from F.X, on the side set by DR_SIDE.
-            XfootBL = F.X - DR_SIDE * (F.Bx / 2 * Math.Cos(RAD(F.THETA)) + F.By / 2 * Math.Sin(RAD(F.THETA)))
+            XfootBL = F.X - DR_SIDE * (F.Bx / 2 * Math.Cos(ToRadians(F.THETA)) + F.By / 2 * Math.Sin(ToRadians(F.THETA)))
 
 
             Dim Yload As Double
@@ -392,7 +392,7 @@ Module MOD_WMATA
             X_FROM_WALL_POINTLOAD = Math.Abs(XX - XfootBL)
 
             'FOR SHALLOW FOOTING Q2 is the distance of footing from inside of wall L-(B2/2*Sin(Theta +B5/2*cos(theta)
-            DFPROJECTED_ACROSSWALL = Math.Abs(F.Bx * Math.Cos(RAD(F.THETA))) + Math.Abs(F.By * Math.Sin(RAD(F.THETA)))
+            DFPROJECTED_ACROSSWALL = Math.Abs(F.Bx * Math.Cos(ToRadians(F.THETA))) + Math.Abs(F.By * Math.Sin(ToRadians(F.THETA)))
             ' Footings pass the projected width and F.y, which turn on the band factor in
             ' SetWMATAsurcharge.
             SetWMATAsurcharge(MyN, DQy, DR_SIDE, ST, MyW, LOADTYPE_INDIVIDUAL_FOOTING_AS_POINTLOAD, Yload, X_FROM_WALL_POINTLOAD, DFPROJECTED_ACROSSWALL, F.y)

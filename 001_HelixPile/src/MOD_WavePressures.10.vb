@@ -25,7 +25,7 @@ Partial Module MOD_WavePressures
             Dim MyST As Stage = DS.Stages(MyN)
             Dim EL_layer_head As Double = Y_Surface(Wres.RES.x, MyST)
             Dim Ymudline As Double = Wres.RES.Top
-            Dim BERM_ALPHA_RAD As Double = RAD(BETA)
+            Dim BERM_ALPHA_RAD As Double = ToRadians(BETA)
             MyXML.Add_SimpleText("Examine PROVERBS approach for wave pressures & berms:")
 
             ' This local hides the Hs field, so the classification uses Hsi and not the field Hs.

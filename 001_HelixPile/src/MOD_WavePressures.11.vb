@@ -28,7 +28,7 @@ Partial Module MOD_WavePressures
             MyXML.Add_SimpleEqual("d", "water", Math.Round(B, 3), DS.ProjectInfo.UnitL & " water depth to wall base")
             MyXML.Add_SimpleEqual("d", "f", Math.Round(B, 3), DS.ProjectInfo.UnitL & " water depth to ground surface")
 
-            Mod_Math.RAD(BETA)
+            GeometryHelpers.ToRadians(BETA)
 
             Call Return_BermHeightAndBaseWidth(MyStage, MySIDE, hb, hh, bb, DS.ProjectInfo, MyN, myx)
             MyXML.Add_SimpleEqual("B", "b.base", Math.Round(hb, 3), DS.ProjectInfo.UnitL & " berm width at base")

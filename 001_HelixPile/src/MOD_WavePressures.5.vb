@@ -43,7 +43,7 @@ Partial Module MOD_WavePressures
             ' This product is the water weight term that multiplies depths and wave heights to
             ' give pressures in every branch.
             Dim WATER_DENSITY As Double = DS.Water.g * DS.ProjectInfo.ConvG
-            Dim beta_R As Double = RAD(BETA)
+            Dim beta_R As Double = ToRadians(BETA)
             Dim L As Double = ReturnWaveLength(WaveLengthMethod, DS.ProjectInfo, MyXML)
             Dim PYSEA As Integer = 0
             ' Method 9 replaces MyDesignMethod with the method PROVERBS_METHOD picks, and forces
@@ -433,7 +433,7 @@ Partial Module MOD_WavePressures
                     ' d must be positive: at d = 0 the ratio is 0/0. Example nonbreaking case with
                     ' d/L = 0.1: 4 pi d/L = 1.257 and sinh = 1.614, giving p1_max = 0.903 Hs x
                     ' water term. With cosh(0.628) = 1.204, p2_bot = 0.750 Hs x water term.
-                    p1_max = (0.6 + 0.5 * (4 * Math.PI * d / L_READ / Mod_Math.sinh(4 * Math.PI * d / L_READ)) ^ 2 + B_breaking) * Hs * WATER_DENSITY
+                    p1_max = (0.6 + 0.5 * (4 * Math.PI * d / L_READ / GeometryHelpers.sinh(4 * Math.PI * d / L_READ)) ^ 2 + B_breaking) * Hs * WATER_DENSITY
                     p2_bot = p1_max / Math.Cosh(2 * Math.PI * d / L_READ)
                     pu_base = p2_bot
 

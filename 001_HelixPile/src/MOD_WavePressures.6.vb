@@ -396,7 +396,7 @@ Partial Module MOD_WavePressures
         ''' turns the direction by pi. Every other side keeps the wave angle.
         ''' </summary>
         Public Shared Function GetFlowDirection(ByRef ST As MOD_StageClass.Stage)
-            Dim alpha As Double = RAD(ST.WaveSettings.AngleWaveDEG)
+            Dim alpha As Double = ToRadians(ST.WaveSettings.AngleWaveDEG)
             Select Case ST.WaveSettings.Side
 
                 Case 2

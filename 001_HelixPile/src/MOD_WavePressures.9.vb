@@ -25,7 +25,7 @@ Partial Module MOD_WavePressures
             Dim HW As Double = ELW - EL_SUR
             MyXML.Add_SimpleEqual("d", "water", Math.Round(HWall, 3), DS.ProjectInfo.UnitL & " water depth to wall base")
             MyXML.Add_SimpleEqual("d", "f", Math.Round(HWall, 3), DS.ProjectInfo.UnitL & " water depth to ground surface")
-            RAD(BETA)
+            ToRadians(BETA)
             Dim B As Double
             Dim BTOP As Double
             Dim HB As Double
@@ -234,7 +234,7 @@ Partial Module MOD_WavePressures
             ' A footing surface above the water level has no wave case.
             If ELW - Y_FT < 0 Then Return -1
 
-            RAD(BETA)
+            ToRadians(BETA)
             MyXML.Add_SimpleText("Examine PROVERBS approach for wave pressures & berms:")
             ' The wall is at the first footing point, or at the last one for a positive side.
             Dim X_WALL As Double = PTFT(0).X

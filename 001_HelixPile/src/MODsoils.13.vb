@@ -71,8 +71,8 @@ Partial Module MODsoils
                 ' the UseRadians check below.
                 S.FR = Math.Atan(Mytanfres) 'convert back to the original definition
             Else
-                Dim myTan1 As Double = Tan(RAD(S.FR))
-                Dim myTan2 As Double = Tan(RAD(SoilMix.FR))
+                Dim myTan1 As Double = Tan(ToRadians(S.FR))
+                Dim myTan2 As Double = Tan(ToRadians(SoilMix.FR))
                 Dim Mytanfres As Double = AdjustProperty(myTan1, myTan2, RAT)
                 S.FR = Math.Atan(Mytanfres) 'convert back to the original definition
             End If
@@ -116,12 +116,12 @@ Partial Module MODsoils
         ''' nOCR = 0.5 the result is 0.5 × 2 = 1.0.
         ''' </summary>
         Public Function KoJacky(ByRef MyOCR As Double) As Double
-            KoJacky = 1 - Sin(RAD(FR))
+            KoJacky = 1 - Sin(ToRadians(FR))
             If SoilType = 1 Then
                 ' For SoilType 1, FRcv replaces FR only when it is positive, so a zero FRcv falls
                 ' back to FR.
                 If FRcv > 0 Then
-                    KoJacky = 1 - Sin(RAD(FRcv)) 'This is the inplane KoNC for clays
+                    KoJacky = 1 - Sin(ToRadians(FRcv)) 'This is the inplane KoNC for clays
                 End If
             End If
             ' An OCR of 1 leaves the value unchanged, and an OCR below 1 with a positive nOCR
@@ -847,7 +847,7 @@ Partial Module MODsoils
             ' it.
             TheRock.nOCR = 1 'jacky formula exponent
             ' This uses the rounded FR in degrees, so FR = 40 gives 1 - 0.643 = 0.357.
-            TheRock.KoNC = (1 - Math.Sin(RAD(TheRock.FR))) '1-sin phi
+            TheRock.KoNC = (1 - Math.Sin(ToRadians(TheRock.FR))) '1-sin phi
             ' Ka and Kp are computed from the rounded FR.
             TheRock.KaP = MODsoils.Rankine_Ka(TheRock.FR, False)
             TheRock.KpP = MODsoils.Rankine_Kp(TheRock.FR, False)

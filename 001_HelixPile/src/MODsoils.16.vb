@@ -99,7 +99,7 @@ Partial Module MODsoils
             'theta0 is angle where maximum strength occurs
             'theta is angle
             Dim alpha As Double = theta
-            Dim theta0 As Double = Mod_Math.RAD(theta0DEG)
+            Dim theta0 As Double = GeometryHelpers.ToRadians(theta0DEG)
             ' theta0DEG is always in degrees. Only theta is converted, and only when IsRAD is
             ' False.
             If IsRAD = False Then
@@ -125,13 +125,13 @@ Partial Module MODsoils
                     Su *= fa
                     ' Friction is scaled through its tangent, not its angle. FR 30 with fa 0.8
                     ' gives atan(0.577 * 0.8) = 24.8 degrees.
-                    Dim T1 As Double = Math.Tan(Mod_Math.RAD(FR)) * fa
-                    FR = Mod_Math.DEG(Math.Atan(T1))
+                    Dim T1 As Double = Math.Tan(GeometryHelpers.ToRadians(FR)) * fa
+                    FR = GeometryHelpers.DEG(Math.Atan(T1))
                 Case 2 'layer soils
                     ' Layer angles are compared in degrees, so a radian theta is converted first.
                     theta_NOTRAD = theta
                     If IsRAD = True Then
-                        theta_NOTRAD = Mod_Math.DEG(theta)
+                        theta_NOTRAD = GeometryHelpers.DEG(theta)
                     End If
                     Dim sa As MODsoils.StrengthAnisotropyLayer
                     ' The loop does not stop at the first match. When several layers cover the

@@ -1,4 +1,4 @@
-Imports HelixPile.Mod_Math
+Imports HelixPile.GeometryHelpers
 Imports HelixPile.ModMain
 Imports HelixPile.DEEPEX_DataBase3D
 Imports HelixPile.MOD_MATERIAL_DataBase

@@ -70,7 +70,7 @@ Partial Module MODsoils
 
         ' The report always shows degrees, because it is written before the optional radian
         ' conversion.
-        MyXL.Add_OneParameterMergeTwoParameterFraction(Mod_Math.GREEK_PHI, "SPT", "25 + 28", "", "", "N", "60", System.Math.Round(Patm, 4) & " " & Mod_Math.GREEK_Sigma, "ve", Math.Round(fr, 3), "deg but smaller than 55 deg")
+        MyXL.Add_OneParameterMergeTwoParameterFraction(GeometryHelpers.GREEK_PHI, "SPT", "25 + 28", "", "", "N", "60", System.Math.Round(Patm, 4) & " " & GeometryHelpers.GREEK_Sigma, "ve", Math.Round(fr, 3), "deg but smaller than 55 deg")
 
         If IsRad Then
             fr *= Math.PI / 180
@@ -101,12 +101,12 @@ Partial Module MODsoils
         End If
         Dim ft As Double = (N / (12.2 + 20.3 * SVE1 / Patm)) ^ 0.34
 
-        MyXL.Add_FractionOneByTwo("a", "1", "N", "SPT", "", "12.2 + 20.3 " & Mod_Math.GREEK_Sigma, "ve", "", "/" & Math.Round(Patm, 3), "", "", Math.Round(N / (12.2 + 20.3 * SVE1 / Patm), 3), " ")
+        MyXL.Add_FractionOneByTwo("a", "1", "N", "SPT", "", "12.2 + 20.3 " & GeometryHelpers.GREEK_Sigma, "ve", "", "/" & Math.Round(Patm, 3), "", "", Math.Round(N / (12.2 + 20.3 * SVE1 / Patm), 3), " ")
         ft = Math.Atan(ft)
 
 
         ' The report converts to degrees itself, because ft is still in radians here.
-        MyXL.Add_ThreeParameterMerge(Mod_Math.GREEK_PHI, "SPT.tc", "atan[", "", "", "", "", "a", "1", "0.34", "", ")", "", "", "", Math.Round(ft * 180 / Math.PI, 2), " degrees (Triaxial compression eq)")
+        MyXL.Add_ThreeParameterMerge(GeometryHelpers.GREEK_PHI, "SPT.tc", "atan[", "", "", "", "", "a", "1", "0.34", "", ")", "", "", "", Math.Round(ft * 180 / Math.PI, 2), " degrees (Triaxial compression eq)")
         If IsRad = False Then ft *= 180 / Math.PI
 
         Return ft
@@ -121,7 +121,7 @@ Partial Module MODsoils
     Function EstimateFrictionFromSPT_KullhawyChen_2007(ByRef N60 As Double, ByRef IsRAD As Boolean, ByRef MyXL As MOD_XmlResults.MyXML_Result) As Double
         Dim fr As Double = 27.5 + 9.2 * System.Math.Log10(N60)
 
-        MyXL.Add_ThreeParameterMerge(Mod_Math.GREEK_PHI, "", "27.5", "", "", "+", "", "9.2 log(", "", "", "", "N", "60", "", ")", Math.Round(fr, 3), " deg, Kullhaway-Chen 2007")
+        MyXL.Add_ThreeParameterMerge(GeometryHelpers.GREEK_PHI, "", "27.5", "", "", "+", "", "9.2 log(", "", "", "", "N", "60", "", ")", Math.Round(fr, 3), " deg, Kullhaway-Chen 2007")
 
         If IsRAD Then fr *= Math.PI / 180
         Return fr
@@ -165,7 +165,7 @@ Partial Module MODsoils
         Dim myLocatior As Integer = 0
         Dim y2 As Double
         ' When the lookup fails, the soft-clay value 0.03 is used.
-        If Mod_Math.Find_VALatX(x, y, su2, y2, myLocatior) = False Then y2 = 0.03
+        If GeometryHelpers.Find_VALatX(x, y, su2, y2, myLocatior) = False Then y2 = 0.03
 
         Return y2
     End Function
@@ -290,11 +290,11 @@ Partial Module MODsoils
         Loop
         ' Sections that share layers add the same index more than once, so duplicates are removed
         ' before the -1 entries.
-        Mod_Math.Array_removeDuplicates(Iused)
+        GeometryHelpers.Array_removeDuplicates(Iused)
         ' The loop walks backward so that each removal does not shift entries still to be checked.
         i = Iused.GetUpperBound(0)
         Do Until i < 0
-            If Iused(i) = -1 Then Mod_Math.Array_RemoveItem(Iused, i)
+            If Iused(i) = -1 Then GeometryHelpers.Array_RemoveItem(Iused, i)
             i -= 1
         Loop
 

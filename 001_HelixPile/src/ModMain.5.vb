@@ -20,7 +20,7 @@ Imports DevExpress.XtraPrinting
 Imports DevExpress.XtraReports.UI
 Imports CBiosMathNet
 Imports Deepexpiles
-Imports Mod_Math
+Imports GeometryHelpers
 Imports Mod_XY_TO_PLAXIS
 Imports System.Reflection
 

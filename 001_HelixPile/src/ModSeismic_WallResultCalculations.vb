@@ -1,5 +1,5 @@
 #Region "Imports"
-Imports HelixPile.Mod_Math
+Imports HelixPile.GeometryHelpers
 Imports HelixPile.ModWater
 Imports HelixPile.Mod_WallResults
 #End Region 'Imports

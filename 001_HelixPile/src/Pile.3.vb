@@ -272,7 +272,7 @@ Partial Module MOD_PileClass
                         ' The start angle already includes one step beyond a full turn, and the
                         ' loop adds a step before the first fin. With 4 plates and THETA 0, the
                         ' first fin sits at 2*pi + pi.
-                        Dim TETA_I As Double = 2 * Math.PI + TETA_ROT + RAD(MyTB.MyFin.THETA_DEG)
+                        Dim TETA_I As Double = 2 * Math.PI + TETA_ROT + ToRadians(MyTB.MyFin.THETA_DEG)
                         Dim LEMBED_START As Double = 0
                         Dim DPILE As Double = 0
                         If MyTB.HasExternalPipe Or MyTB.HasExternalRC Then
@@ -290,14 +290,14 @@ Partial Module MOD_PileClass
                         If ShowTransparentB Then BrushPlate.Color = Color.FromArgb(TranLevel, Color.DarkSlateGray)
 
                         'SS9(88)-a counterclock wising rotation
-                        Dim ALFA_B As Double = RAD(Angle) 'angolo galleggio
+                        Dim ALFA_B As Double = ToRadians(Angle) 'angolo galleggio
                         ' A pile inclined in a plan-rotated plane is drawn at its apparent angle
                         ' atan(sin a / (cos a cos t)). For example, a = 45 and t = 60 give tan = 1
                         ' / 0.5 = 2, about 63.4 degrees. This is skipped when cos a rounds to 1 or
                         ' the plan angle is 0.
                         If Math.Round(Math.Cos(ALFA_B), 4) <> 1 AndAlso AnglePlan() <> 0 Then
                             Dim ALFA_U As Double = Math.Cos(ALFA_B)
-                            Dim TETA_C As Double = RAD(AnglePlan())
+                            Dim TETA_C As Double = ToRadians(AnglePlan())
                             Dim ALFA_B_L As Double = ALFA_U * Math.Cos(TETA_C)
                             ALFA_B = Math.Atan(Math.Sin(ALFA_B) / ALFA_B_L)
                         End If
@@ -310,7 +310,7 @@ Partial Module MOD_PileClass
                             If Math.Round(TETA_I, 3) < Math.PI Then Exit For
 
 
-                            Dim P_LIST As List(Of Node3D) = MyFinConfig.GenerateDrawNodePositionsHelicalFull(LEMBED_START, DPILE, MyI, ALFA_B, Z, X, MyTB.MyFin.LSTART, MyTB.Dp, TETA_I, RAD(AnglePlan))
+                            Dim P_LIST As List(Of Node3D) = MyFinConfig.GenerateDrawNodePositionsHelicalFull(LEMBED_START, DPILE, MyI, ALFA_B, Z, X, MyTB.MyFin.LSTART, MyTB.Dp, TETA_I, ToRadians(AnglePlan))
 
                             ' A path needs at least two nodes.
                             If P_LIST.Count > 1 Then

@@ -522,12 +522,12 @@ Partial Module PileAnalysisModule4
                                     Pz.j(i) = Feffective
 
                                     If FinConfig.NPLATES = BinaryResources.GetInt(3) Then
-                                        Dim fy_x As Double = Math.Abs(Feffective * Math.Cos(RAD(fin.THETA_DEG)))
-                                        Dim fx_y As Double = Math.Abs(FeffectiveY * Math.Sin(RAD(fin.THETA_DEG)))
+                                        Dim fy_x As Double = Math.Abs(Feffective * Math.Cos(ToRadians(fin.THETA_DEG)))
+                                        Dim fx_y As Double = Math.Abs(FeffectiveY * Math.Sin(ToRadians(fin.THETA_DEG)))
                                         Pz.m(i) = Math.Max(Pz.m(i), fy_x)
                                         Pz.n(i) = Math.Max(Pz.n(i), fx_y)
                                     Else
-                                        Dim Ostart As Double = RAD(fin.THETA_DEG)
+                                        Dim Ostart As Double = ToRadians(fin.THETA_DEG)
                                         Dim angleStep As Double = BinaryResources.GetDouble(397) / FinConfig.NPLATES
                                         Dim Fy_x As Double = BinaryResources.GetDouble(8)
                                         Dim Fx_y As Double = BinaryResources.GetDouble(8)
@@ -704,12 +704,12 @@ Partial Module PileAnalysisModule4
                             Pz.j(i) = I_V * uPROJECT.ProjectInfo.Scale
                             If Finconfig.NPLATES = BinaryResources.GetInt(3) Then
                                 Dim MX_y = BinaryResources.GetDouble(11) * Deffinitner + Pz.i(i)
-                                Dim fy_x As Double = Math.Abs(MX_y * Math.Cos(RAD(lunit.CoatingModel.THETA_DEG)))
-                                Dim fx_y As Double = Math.Abs(MX_y * Math.Sin(RAD(lunit.CoatingModel.THETA_DEG)))
+                                Dim fy_x As Double = Math.Abs(MX_y * Math.Cos(ToRadians(lunit.CoatingModel.THETA_DEG)))
+                                Dim fx_y As Double = Math.Abs(MX_y * Math.Sin(ToRadians(lunit.CoatingModel.THETA_DEG)))
                                 Pz.m(i) = Math.Max(Pz.m(i), fy_x)
                                 Pz.n(i) = Math.Max(Pz.n(i), fx_y)
                             Else
-                                Dim Ostart As Double = RAD(lunit.CoatingModel.THETA_DEG)
+                                Dim Ostart As Double = ToRadians(lunit.CoatingModel.THETA_DEG)
                                 Dim angleStep As Double = BinaryResources.GetDouble(397) / Finconfig.NPLATES
                                 Dim M_X As Double = 0.0
                                 Dim M_Y As Double = 0.0

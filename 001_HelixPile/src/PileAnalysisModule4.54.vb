@@ -47,7 +47,7 @@ Partial Module PileAnalysisModule4
             Dim AnchorTopOverburdenThickness As Double = StressPointDistanceFromNodes(StressPointNumber, AnchorEndLevelStress, DEEP)
             MyReport.Add_SimpleEqual(TextDecoder.Decode("", 61822), "", Math.Round(AnchorTopOverburdenThickness, BinaryResources.GetInt(2)), SectionDisplayUnits.Panel)
 
-            Dim PHI_Block As Double = RAD(Inout1.Angle)
+            Dim PHI_Block As Double = ToRadians(Inout1.Angle)
 
             Dim CF As Double = Meyerhoff_H_by_Diam(fr, BinaryResources.GetInt(1) <> 0)
             MyReport.Add_SimpleText(TextDecoder.Decode("", 62576))
@@ -68,7 +68,7 @@ Partial Module PileAnalysisModule4
             Dim Meyerhoff_m_r As Double = Meyerhoff_m(DEEP.FrictionResistance(StressPointNumber), BinaryResources.GetInt(1) <> 0)
             Dim Meyerhoff_maxS_r As Double = Meyerhoff_maxS(DEEP.FrictionResistance(StressPointNumber), BinaryResources.GetInt(1) <> 0)
             Dim TURN_r_1 As Double = DEEP.SVeff(StressPointNumber) * Meyrhoff_Ku(DEEP.FrictionResistance(StressPointNumber), BinaryResources.GetInt(1) <> 0)
-            Dim PHI_r_1 As Double = RAD(DEEP.FrictionResistance(StressPointNumber))
+            Dim PHI_r_1 As Double = ToRadians(DEEP.FrictionResistance(StressPointNumber))
             Dim PHI_r As Double = PHI_r_1
             Dim TURN_r As Double = BinaryResources.GetDouble(8)
             Dim sur_r_1 As Double = DEEP.c(StressPointNumber)
@@ -106,7 +106,7 @@ Partial Module PileAnalysisModule4
                     Meyerhoff_maxS_t = Math.Min(Meyerhoff_m_t, Meyerhoff_maxS_r) 'For all other levels, find the minimum between points
                     TURN_r = DEEP.SVeff(j) * Meyerhoff_Kp0_r * Meyerhoff_maxS_t
                     sur_r = DEEP.c(j)
-                    PHI_r = RAD(DEEP.FrictionResistance(j))
+                    PHI_r = ToRadians(DEEP.FrictionResistance(j))
                     Uplift_Resistance += DIFF_POINT_DIS_r * BinaryResources.GetDouble(17) * (sur_r + sur_r_1) + DIFF_POINT_DIS_r * (BinaryResources.GetDouble(17) * (TURN_r_1 * Math.Tan(PHI_r_1) + TURN_r * Math.Tan(PHI_r))) * AnchorPerimeter
 
                     DIFF_OVERBURDEN_r = (DEEP.SVeff(j) - DEEP.SVeff(JPLUS1)) * DIFF_POINT_DIS_r * Math.Sin(PHI_Block) + Math.Abs(DEEP.SVeff(j) - DEEP.SVeff(JPLUS1)) * BinaryResources.GetDouble(17) * (Math.Tan(PHI_r_1) + Math.Tan(PHI_r)) * DIFF_POINT_DIS_r * Math.Cos(PHI_Block) * PU_Cone_Area
@@ -146,7 +146,7 @@ Partial Module PileAnalysisModule4
                     Meyerhoff_maxS_t = Math.Min(Meyerhoff_m_t, Meyerhoff_maxS_r)
                     TURN_r = DEEP.SVeff(j) * Meyerhoff_Kp0_r * Meyerhoff_maxS_t
                     sur_r = DEEP.c(j)
-                    PHI_r = RAD(DEEP.FrictionResistance(j))
+                    PHI_r = ToRadians(DEEP.FrictionResistance(j))
                     Uplift_Resistance += DIFF_POINT_DIS_r * BinaryResources.GetDouble(17) * (sur_r + sur_r_1) + DIFF_POINT_DIS_r * (BinaryResources.GetDouble(17) * (TURN_r_1 * Math.Tan(PHI_r_1) + TURN_r * Math.Tan(PHI_r))) * AnchorPerimeter
 
                     DIFF_OVERBURDEN_r = (DEEP.SVeff(j) - DEEP.SVeff(JPLUS1)) * DIFF_POINT_DIS_r * Math.Sin(PHI_Block) + Math.Abs(DEEP.SVeff(j) - DEEP.SVeff(JPLUS1)) * BinaryResources.GetDouble(17) * (Math.Tan(PHI_r_1) + Math.Tan(PHI_r)) * DIFF_POINT_DIS_r * Math.Cos(PHI_Block) * PU_Cone_Area
@@ -157,7 +157,7 @@ Partial Module PileAnalysisModule4
                     TURN_r_1 = TURN_r
 
                 Next j
-                PHI_r = RAD(DEEP.FrictionResistance(AnchorEndLevelStress))
+                PHI_r = ToRadians(DEEP.FrictionResistance(AnchorEndLevelStress))
                 DIFF_OVERBURDEN_r = (DEEP.SVeff(TempPoint) - DEEP.SVeff(AnchorEndLevelStress)) * DIFF_POINT_DIS_r * Math.Sin(PHI_Block) + Math.Abs(DEEP.SVeff(TempPoint) - DEEP.SVeff(AnchorEndLevelStress)) * BinaryResources.GetDouble(17) * (Math.Tan(PHI_r_1) + Math.Tan(PHI_r)) * DIFF_POINT_DIS_r * Math.Cos(PHI_Block) * PU_Cone_Area
                 Uplift_Resistance += DIFF_OVERBURDEN_r
             End If

@@ -118,7 +118,7 @@ Partial Module SegmentalJointTools
                 Case 1 ' an angle
                     Return TaperEndDistance
                 Case 2
-                    Return Diameter * PROJ.Scale * Math.Tan(GeometryHelpers.RAD(TaperEndDistance)) * BinaryResources.GetDouble(11)
+                    Return Diameter * PROJ.Scale * Math.Tan(GeometryHelpers.ToRadians(TaperEndDistance)) * BinaryResources.GetDouble(11)
                 Case Else
                     Return 0
             End Select

@@ -150,7 +150,7 @@ Partial Module ShearDesign
                 Report.Add_TwoParameterMultiply(GeometryHelpers.ConfigTextThirteen, TextDecoder.Decode("", 58431), TextDecoder.Decode("", 62849), "", GeometryHelpers.ConfigTextTwelve, TextDecoder.Decode("", 58098), Math.Round(Vo, BinaryResources.GetInt(2)), TextDecoder.Decode("", 58423))
             End If
 
-            Vo = GeometryHelpers.RAD(Vo)
+            Vo = GeometryHelpers.ToRadians(Vo)
             Dim FcMpa As Double = Return_FcMPA(bfc, Worksheet)
 
             Dim ParameterKV As Double = BinaryResources.GetDouble(BetaFactor) / (BinaryResources.GetDouble(9) + BinaryResources.GetDouble(1685) * Beta)
@@ -188,7 +188,7 @@ Partial Module ShearDesign
                 Report.Add_TwoParameterMultiply(GeometryHelpers.ConfigTextThirteen, TextDecoder.Decode("", 60515), TextDecoder.Decode("", 60402), "", GeometryHelpers.ConfigTextTwelve, TextDecoder.Decode("", 57965), Math.Round(Vo, BinaryResources.GetInt(2)), TextDecoder.Decode("", 59828))
             End If
 
-            Vo = GeometryHelpers.RAD(Vo)
+            Vo = GeometryHelpers.ToRadians(Vo)
             AS3600_2018_Return_VucMax = BinaryResources.GetDouble(177) * bfc * (GeometryHelpers.cot(Vo) / (BinaryResources.GetDouble(9) + GeometryHelpers.cot(Vo) ^ BinaryResources.GetDouble(DepthDivisor)))
         End Function
         Function AS3600_AvMin(ByRef bfc As Double, ByRef Report As FormulaFormatting.FractionBuilder, ByRef Ac_shear As Double, ByRef W As ConcreteCodeDefaults.ConcreteCode, ByRef s As Double, ByRef Fy As Double, ByRef DV As Double, ByRef Bw As Double, ByRef Worksheet As ProjectInfoHelper.ProjectInfo2) As Double

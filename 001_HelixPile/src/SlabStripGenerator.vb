@@ -321,7 +321,7 @@ Module MOD_SlabStripGenerator
                 GeneratePileXposList.Add(p.localX)
             Next
             ' Pile X values are compared exactly, so 1.0 and 1.0000001 are separate columns.
-            Mod_Math.ListRemoveDuplicates(GeneratePileXposList)
+            GeometryHelpers.ListRemoveDuplicates(GeneratePileXposList)
             GeneratePileXposList.Sort()
         End Function
         Public Shared Function GeneratePileYposList(ByRef F As MOD_Footings.Footing) As List(Of Double)
@@ -329,7 +329,7 @@ Module MOD_SlabStripGenerator
             For Each p In F.Piles
                 GeneratePileYposList.Add(p.localY)
             Next
-            Mod_Math.ListRemoveDuplicates(GeneratePileYposList)
+            GeometryHelpers.ListRemoveDuplicates(GeneratePileYposList)
             GeneratePileYposList.Sort()
         End Function
         Public Shared Function XCoordinateAlreadyInStrips(ByRef v As List(Of SlabStrip), ByRef xLocal As Double) As Boolean
@@ -363,10 +363,10 @@ Module MOD_SlabStripGenerator
             ' The strip layout uses the bounding box of the outline, and each strip is then
             ' clipped to the outline.
             FT.GeneratePathPTS(xrec, yrect, False, True)
-            Xmin = Mod_Math.Array_FindMin(xrec)
-            Xmax = Mod_Math.Array_FindMax(xrec)
-            Ymax = Mod_Math.Array_FindMax(yrect)
-            Ymin = Mod_Math.Array_FindMin(yrect)
+            Xmin = GeometryHelpers.Array_FindMin(xrec)
+            Xmax = GeometryHelpers.Array_FindMax(xrec)
+            Ymax = GeometryHelpers.Array_FindMax(yrect)
+            Ymin = GeometryHelpers.Array_FindMin(yrect)
             If F.Piles.Count = 0 Then
                 myStrips.AddRange(GenerateStripsAtXintervalsWithPath(Xmin, Xmax, Ymax, Ymin, MyBaseWidth, xrec, yrect))
                 myStrips.AddRange(GenerateStripsAtYintervalsWithPath(Ymin, Ymax, Xmin, Xmax, MyBaseWidth, xrec, yrect))
@@ -619,15 +619,15 @@ Module MOD_SlabStripGenerator
             Dim xIntercept1 As Double = 0.5 * (xmin + xMax)
             Dim yIntercept1 As Double = yMax + 1
             Dim yIntercept2 As Double = yMin - 1
-            If Not Mod_Math.Path_Segment_Intersect_List(x, y, xIntercept1, yIntercept2, xIntercept1, yIntercept1, a1x, a1y) Then
+            If Not GeometryHelpers.Path_Segment_Intersect_List(x, y, xIntercept1, yIntercept2, xIntercept1, yIntercept1, a1x, a1y) Then
                 Return Nothing
             End If
             ' A single crossing bounds no inside run.
             If a1y.GetUpperBound(0) = 0 Then Return Nothing
             Dim YT1 As Double
             Dim YB1 As Double
-            YT1 = Mod_Math.Array_FindMax(a1y)
-            YB1 = Mod_Math.Array_FindMin(a1y)
+            YT1 = GeometryHelpers.Array_FindMax(a1y)
+            YB1 = GeometryHelpers.Array_FindMin(a1y)
             ' No strip is made when the highest crossing is at the lower bound.
             If YT1 = yMin Then Return Nothing
 
@@ -635,20 +635,20 @@ Module MOD_SlabStripGenerator
             Dim a2y() As Double
             ' Crossings at both strip edges widen YT1 and YB1, so a sloping outline is covered
             ' across the whole width.
-            If Mod_Math.Path_Segment_Intersect_List(x, y, xmin, yIntercept2, xmin, yIntercept1, a2x, a2y) Then
+            If GeometryHelpers.Path_Segment_Intersect_List(x, y, xmin, yIntercept2, xmin, yIntercept1, a2x, a2y) Then
                 If a2x IsNot Nothing Then
-                    YB1 = Math.Min(YB1, Mod_Math.Array_FindMin(a2y))
-                    YT1 = Math.Max(YT1, Mod_Math.Array_FindMax(a2y))
+                    YB1 = Math.Min(YB1, GeometryHelpers.Array_FindMin(a2y))
+                    YT1 = Math.Max(YT1, GeometryHelpers.Array_FindMax(a2y))
                 End If
 
             End If
 
             a2x = Nothing
             a2y = Nothing
-            If Mod_Math.Path_Segment_Intersect_List(x, y, xMax, yIntercept2, xMax, yIntercept1, a2x, a2y) Then
+            If GeometryHelpers.Path_Segment_Intersect_List(x, y, xMax, yIntercept2, xMax, yIntercept1, a2x, a2y) Then
                 If a2x IsNot Nothing Then
-                    YB1 = Math.Min(YB1, Mod_Math.Array_FindMin(a2y))
-                    YT1 = Math.Max(YT1, Mod_Math.Array_FindMax(a2y))
+                    YB1 = Math.Min(YB1, GeometryHelpers.Array_FindMin(a2y))
+                    YT1 = Math.Max(YT1, GeometryHelpers.Array_FindMax(a2y))
                 End If
             End If
             ls.RefPT.X = 0.0#
@@ -732,28 +732,28 @@ Module MOD_SlabStripGenerator
             Dim yIntercept1 As Double = 0.5 * (yMin + yMax)
             Dim xIntercept1 As Double = xmin - 1
             Dim xIntercept2 As Double = xMax + 1
-            If Not Mod_Math.Path_Segment_Intersect_List(x, y, xIntercept1, yIntercept1, xIntercept2, yIntercept1, a1x, a1y) Then
+            If Not GeometryHelpers.Path_Segment_Intersect_List(x, y, xIntercept1, yIntercept1, xIntercept2, yIntercept1, a1x, a1y) Then
                 Return Nothing
             End If
 
             If a1y.GetUpperBound(0) = 0 Then Return Nothing
-            Dim XR1 As Double = Mod_Math.Array_FindMax(a1x)
-            Dim XL1 As Double = Mod_Math.Array_FindMin(a1x)
+            Dim XR1 As Double = GeometryHelpers.Array_FindMax(a1x)
+            Dim XL1 As Double = GeometryHelpers.Array_FindMin(a1x)
             Dim a2x() As Double
             Dim a2y() As Double
-            If Mod_Math.Path_Segment_Intersect_List(x, y, xIntercept1, yMin, xIntercept2, yMin, a2x, a2y) Then
+            If GeometryHelpers.Path_Segment_Intersect_List(x, y, xIntercept1, yMin, xIntercept2, yMin, a2x, a2y) Then
                 If a2x IsNot Nothing Then
-                    XL1 = Math.Min(XL1, Mod_Math.Array_FindMin(a2x))
-                    XR1 = Math.Max(XR1, Mod_Math.Array_FindMax(a2x))
+                    XL1 = Math.Min(XL1, GeometryHelpers.Array_FindMin(a2x))
+                    XR1 = Math.Max(XR1, GeometryHelpers.Array_FindMax(a2x))
                 End If
 
             End If
             a2x = Nothing
             a2y = Nothing
-            If Mod_Math.Path_Segment_Intersect_List(x, y, xIntercept1, yMax, xIntercept2, yMax, a2x, a2y) Then
+            If GeometryHelpers.Path_Segment_Intersect_List(x, y, xIntercept1, yMax, xIntercept2, yMax, a2x, a2y) Then
                 If a2x IsNot Nothing Then
-                    XL1 = Math.Min(XL1, Mod_Math.Array_FindMin(a2x))
-                    XR1 = Math.Max(XR1, Mod_Math.Array_FindMax(a2x))
+                    XL1 = Math.Min(XL1, GeometryHelpers.Array_FindMin(a2x))
+                    XR1 = Math.Max(XR1, GeometryHelpers.Array_FindMax(a2x))
                 End If
             End If
             ' Zero width in x gives no strip.
@@ -1005,10 +1005,10 @@ Module MOD_SlabStripGenerator
                 Next
             Next
             ' Mmax and Mmin are the extremes along the strip length, taken over the points i.
-            o.Mmax = Mod_Math.Array_FindMax(o.Mxx)
-            o.Mmin = Mod_Math.Array_FindMin(o.Mxx)
-            o.Vmax = Mod_Math.Array_FindMax(o.Vxx)
-            o.Vmin = Mod_Math.Array_FindMin(o.Vxx)
+            o.Mmax = GeometryHelpers.Array_FindMax(o.Mxx)
+            o.Mmin = GeometryHelpers.Array_FindMin(o.Mxx)
+            o.Vmax = GeometryHelpers.Array_FindMax(o.Vxx)
+            o.Vmin = GeometryHelpers.Array_FindMin(o.Vxx)
         End Sub
         Public Shared Sub GetSlabStripSegmentTotalMomentsFE(ByRef o As SlabStripResults,
                                         ByRef Width As Double, ByRef DX As Double, ByRef R As FEpilegroup3D,
@@ -1089,10 +1089,10 @@ Module MOD_SlabStripGenerator
                 Next
 
             Next
-            o.Mmax = Mod_Math.Array_FindMax(o.Mxx)
-            o.Mmin = Mod_Math.Array_FindMin(o.Mxx)
-            o.Vmax = Mod_Math.Array_FindMax(o.Vxx)
-            o.Vmin = Mod_Math.Array_FindMin(o.Vxx)
+            o.Mmax = GeometryHelpers.Array_FindMax(o.Mxx)
+            o.Mmin = GeometryHelpers.Array_FindMin(o.Mxx)
+            o.Vmax = GeometryHelpers.Array_FindMax(o.Vxx)
+            o.Vmin = GeometryHelpers.Array_FindMin(o.Vxx)
         End Sub
         Public Shared Sub GetSlabStripSegmentMoment(ByRef o As SlabStripResults,
                                         ByRef R As MOD_PileCapResults.PileCapMeshResults)
@@ -1311,9 +1311,9 @@ Module MOD_SlabStripGenerator
                     Dim V As Double = Math.Min(VcapBot, VcapTop)
                     ' The same capacities are written into every load case entry of RES.
                     For Each d In w.RES
-                        Mod_Math.ArraySetVal(d.McapBot, McapU_BOT)
-                        Mod_Math.ArraySetVal(d.McapTop, McapU_TOP)
-                        Mod_Math.ArraySetVal(d.Vcap, V)
+                        GeometryHelpers.ArraySetVal(d.McapBot, McapU_BOT)
+                        GeometryHelpers.ArraySetVal(d.McapTop, McapU_TOP)
+                        GeometryHelpers.ArraySetVal(d.Vcap, V)
                     Next
                 Next
 
@@ -2221,7 +2221,7 @@ Module MOD_SlabStripGenerator
             ' with RAD.
             Dim dLocalAng As Double = F.THETA - p.localROT
             Dim Ang As Double
-            Ang = RAD(dLocalAng)
+            Ang = ToRadians(dLocalAng)
             Outerpoly = New List(Of Node3D)
             Dim LX As Double
             Dim LY As Double

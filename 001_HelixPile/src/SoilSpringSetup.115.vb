@@ -242,7 +242,7 @@ Partial Module SoilSpringSetup
                             spreadAngle = (BinaryResources.GetDouble(309) + GeometryHelpers.DEG(rtLine.frj(pointIndex)) / BinaryResources.GetDouble(11))
                     End Select
 
-                    spreadAngleRad = GeometryHelpers.RAD(spreadAngle)
+                    spreadAngleRad = GeometryHelpers.ToRadians(spreadAngle)
 
                     Select Case pressureMethod
                         Case BinaryResources.GetInt(0)

@@ -174,13 +174,13 @@ Partial Module StrutHelpers
                                 Dim AngX As Double = GeometryHelpers.FindAnglefromX(StartLineNode, EndLineNode)
 
                                 If StartPlateWidth > BinaryResources.GetDouble(8) Then
-                                    Dim NewAng As Double = GeometryHelpers.RAD(Theta1Rad - BinaryResources.GetDouble(198))
+                                    Dim NewAng As Double = GeometryHelpers.ToRadians(Theta1Rad - BinaryResources.GetDouble(198))
                                     StartLineNode = GeometryHelpers.OffSetNodeObj(
                                         StartLineNode, StartPlateWidth, NewAng, BinaryResources.GetDouble(8))
                                 End If
 
                                 If EndPlateWidth > BinaryResources.GetDouble(8) Then
-                                    Dim NewAng As Double = GeometryHelpers.RAD(Theta2Rad - BinaryResources.GetDouble(198))
+                                    Dim NewAng As Double = GeometryHelpers.ToRadians(Theta2Rad - BinaryResources.GetDouble(198))
                                     EndLineNode = GeometryHelpers.OffSetNodeObj(
                                         EndLineNode, EndPlateWidth, NewAng, BinaryResources.GetDouble(8))
                                 End If

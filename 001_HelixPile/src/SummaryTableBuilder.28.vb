@@ -96,7 +96,7 @@ Partial Module SummaryTableBuilder
 
         Dim Iw As Integer = MyDesign.GetWallIndexAtX(ProblemX)
         Iw = Math.Max(Iw, 0)
-        Dim angle = RAD(MyDesign.AngleFromY)
+        Dim angle = ToRadians(MyDesign.AngleFromY)
 
         Dim Result As Double = Calculate_SZ3D_AtPoint(
      iFoot, DB.FoundationElements, DB.Footings, MyDesign.LineLoads, MyDesign.Surcharges,

@@ -196,7 +196,7 @@ Partial Friend Module SummaryTableBuilder
 
 
         Public Function GetProjectedXCoordinateToDSlocalXaxis(ByRef x As Double, ByRef y As Double) As Double
-            Dim RadTheta As Double = RAD(AngleFromY)
+            Dim RadTheta As Double = ToRadians(AngleFromY)
             If Round(Cos(RadTheta), 11) = 0.0# Then
                 GetProjectedXCoordinateToDSlocalXaxis = x
                 Exit Function
@@ -214,7 +214,7 @@ Partial Friend Module SummaryTableBuilder
             Position.X = x
             Position.Y = y
             If AngleFromY <> 0.0# Then
-                Dim RadTheta As Double = RAD(AngleFromY)
+                Dim RadTheta As Double = ToRadians(AngleFromY)
                 Rotate_Coordinates(Position.X, Position.Y, Walls(0).MyWall.X, Walls(0).MyWall.Y, -RadTheta)
             End If
             Return Position

@@ -185,7 +185,7 @@ Module MOD_AreaLoad
             Dim Px() As Double
             Dim Py() As Double
             GetPerimeterPTS(Px, Py, F)
-            Return Mod_Math.Region_Area(Px, Py, True)
+            Return GeometryHelpers.Region_Area(Px, Py, True)
         End Function
         Public Sub GetPerimeterPTS(ByRef X1() As Double, ByRef Y1() As Double, ByRef F As MOD_Footings.Footing)
             ' A full-area load takes the footing's own outline. A partial load uses the stored
@@ -208,8 +208,8 @@ Module MOD_AreaLoad
                     ' The points are shifted to the footing position first and then rotated about
                     ' that position. Reversing the order would rotate them about the global origin
                     ' instead. THETA is in degrees and is converted before rotating.
-                    Mod_Math.Move_Coordinates(X1, Y1, F.x, F.y)
-                    Mod_Math.Rotate_CoordinatesMult(X1, Y1, F.x, F.y, Mod_Math.RAD(F.THETA))
+                    GeometryHelpers.Move_Coordinates(X1, Y1, F.x, F.y)
+                    GeometryHelpers.Rotate_CoordinatesMult(X1, Y1, F.x, F.y, GeometryHelpers.ToRadians(F.THETA))
                 End If
             End If
         End Sub

@@ -74,7 +74,7 @@ Partial Module WallStressCalculator
             BelowGradeEarthq = y - BinaryResources.GetDouble(240)
             SoilEarthq = UnitConversions.SoilAt_XYZ(WallIndex, x, BelowGradeEarthq, Stage, TempBoring, Wall, Borings, Codes, BinaryResources.GetInt(1) <> 0, Project, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, Model.Slabs, Model, BinaryResources.GetDouble(8))
 
-            VerticalEffectiveStress += GeometryHelpers.RAD(SoilEarthq.FrictionAngle)
+            VerticalEffectiveStress += GeometryHelpers.ToRadians(SoilEarthq.FrictionAngle)
             cSlope += SoilEarthq.Cohesion
 
             For C2 As Integer = BinaryResources.GetInt(0) To CInt(Maxqi) Step BinaryResources.GetInt(0)
@@ -83,7 +83,7 @@ Partial Module WallStressCalculator
 
                 SoilEarthq = UnitConversions.SoilAt_XYZ(WallIndex, x, BelowGradeEarthq, Stage, TempBoring, Wall, Borings, Codes, BinaryResources.GetInt(1) <> 0, Project, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, Model.Slabs, Model, BinaryResources.GetDouble(8))
 
-                VerticalEffectiveStress += GeometryHelpers.RAD(SoilEarthq.FrictionAngle)
+                VerticalEffectiveStress += GeometryHelpers.ToRadians(SoilEarthq.FrictionAngle)
 
                 cSlope += SoilEarthq.Cohesion
             Next

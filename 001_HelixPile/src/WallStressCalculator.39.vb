@@ -132,7 +132,7 @@ Partial Module WallStressCalculator
             If Me.FootingPiles.Count = 0 Then Exit Sub
 
             For i = 1 To Me.FootingPiles.Count - 1
-                Dim ga = RAD(gamma)
+                Dim ga = ToRadians(gamma)
                 Dim xx = Me.FootingPiles(i).localX
                 Dim yy = Me.FootingPiles(i).localY
                 If gamma <> 0.0 Then Call GeometryHelpers.Rotate_Coordinates(xx, yy, 0.0, 0.0, ga)

@@ -506,7 +506,7 @@ Partial Friend Module WallStressCalculator
             End If
         Next
         If site.WallIsInclined Then
-            GeometryHelpers.Rotate_CoordinatesMult(wall.NodeX, wall.NodeY, site.X, site.Top, GeometryHelpers.RAD(site.BetaWall))
+            GeometryHelpers.Rotate_CoordinatesMult(wall.NodeX, wall.NodeY, site.X, site.Top, GeometryHelpers.ToRadians(site.BetaWall))
         End If
 
         Set_RT_Wall_Lines(wall, site)

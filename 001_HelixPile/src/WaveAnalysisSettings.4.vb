@@ -39,7 +39,7 @@ Partial Module MOD_WavePressures
             ' formulas below take it as is.
             Dim d As Double = ELW - ELBOT 'DEPTH OF WATER
             Dim p As Double = DS.Water.g * DS.ProjectInfo.ConvG  'water unit weight
-            Dim OMEGA As Double = RAD(BETA)  'returns wall angle in radian
+            Dim OMEGA As Double = ToRadians(BETA)  'returns wall angle in radian
             Dim WaveLen As Double = ReturnWaveLength(WaveLengthMethod, DS.ProjectInfo, MyXML)
             'in the event proverbs is used -reset design method
             Dim Method_Seaward As Integer = DesignMethod_Seaward

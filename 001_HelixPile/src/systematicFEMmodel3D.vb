@@ -1,6 +1,6 @@
 Imports HelixPile.MOD_DesignSection
 Imports HelixPile.MOD_Footings
-Imports HelixPile.Mod_Math
+Imports HelixPile.GeometryHelpers
 Imports HelixPile.ModBorings
 Imports HelixPile.ModMain
 Imports HelixPile.MODSoils
@@ -194,7 +194,7 @@ Public Class systematicFEMmodel3D
 
                     ' The perimeter is rotated about the local origin by THETA, then shifted to
                     ' the footing position.
-                    If F.THETA <> 0 Then Rotate_CoordinatesMult(AreaPerim.PT, 0, 0, RAD(F.THETA))
+                    If F.THETA <> 0 Then Rotate_CoordinatesMult(AreaPerim.PT, 0, 0, ToRadians(F.THETA))
 
                     Move_Coordinates(AreaPerim.PT, F.x + F.xg, F.y + F.yg)
 

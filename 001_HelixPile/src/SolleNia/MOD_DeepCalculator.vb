@@ -30,7 +30,7 @@ Partial Module MOD_DeepCalculator
             x(U + 1) = x(0)
             y(U + 1) = y(0)
 
-            Call RAD(MySt.WaveSettings.AngleWaveDEG) 'Stage wave angle (x_pos,Clockwise)
+            Call ToRadians(MySt.WaveSettings.AngleWaveDEG) 'Stage wave angle (x_pos,Clockwise)
             Dim strOpt As Integer = MySt.WaveSettings.Side
             ' A fixed ray length; a footing wider than this could leave a far edge uncrossed.
             Dim rayLength As Double = 500
@@ -143,7 +143,7 @@ Partial Module MOD_DeepCalculator
             x(U + 1) = x(0)
             y(U + 1) = y(0)
 
-            Dim dirAlpha As Double = Mod_Math.RAD(MySt.WaveSettings.AngleWaveDEG)
+            Dim dirAlpha As Double = GeometryHelpers.ToRadians(MySt.WaveSettings.AngleWaveDEG)
             Dim strOpt As Integer = MySt.WaveSettings.Side
             ' Side option 2 replaces the stage angle with π.
             If strOpt = 2 Then
@@ -168,7 +168,7 @@ Partial Module MOD_DeepCalculator
                     Bs = F.r * 2
                 Case 0, 2
                     Shape = 0
-                    Dim ANGxR As Double = Mod_Math.RAD(F.THETA) - dirAlpha
+                    Dim ANGxR As Double = GeometryHelpers.ToRadians(F.THETA) - dirAlpha
                     ' Bs is the footing width seen across the flow. Example: Bx = 4, By = 2, THETA
                     ' = 0, dirAlpha = 0 gives Bs = 2. The length along the flow is then 4 > 2, so
                     ' the optimization mode turns on.
@@ -180,7 +180,7 @@ Partial Module MOD_DeepCalculator
                     End If
                 Case Else
                     Shape = 0
-                    Dim ANGxR As Double = Mod_Math.RAD(F.THETA) - dirAlpha
+                    Dim ANGxR As Double = GeometryHelpers.ToRadians(F.THETA) - dirAlpha
                     Bs = Math.Abs(F.Bx * Math.Sin(ANGxR)) + Math.Abs(F.By * Math.Cos(ANGxR))
                     If Math.Abs(F.Bx * Math.Cos(ANGxR)) + Math.Abs(F.By * Math.Sin(ANGxR)) > Bs Then
                         LinearWaveLoadOptimizationMode = True
