@@ -22,6 +22,11 @@ Partial Module GeometryHelpers
         b = c
     End Sub
 
+    Public Sub FindMaxMinOfArray(ByRef values() As Double, ByRef maxValue As Double, ByRef minValue As Double)
+        maxValue = values.Max()
+        minValue = values.Min()
+    End Sub
+
     Public Function VAL_IsWithinTolerance(ByVal a As Double, ByVal b As Double, ByVal tolerance As Double) As Boolean
         Return Math.Abs(a - b) <= tolerance
     End Function
