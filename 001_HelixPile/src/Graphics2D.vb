@@ -195,6 +195,14 @@ Public Class Graphics2D
         Dim rBottom As Single = Me._originY + scale * (-ycenter + diameter / 2)
         _bufferedGraphics.Graphics.DrawEllipse(pen, rleft, rtop, rRight - rleft, rBottom - rtop)
     End Sub
+    Public Sub drawFillCircle(pen As Object, brush As Object, diameter As Object, scale As Object, xcenter As Object, ycenter As Object, Optional plotWire As Object = True)
+        Dim rleft As Single = Me._originX - scale * (-xcenter + diameter / 2)
+        Dim rtop As Single = Me._originY - scale * (ycenter + diameter / 2)
+        Dim rRight As Single = Me._originX + scale * (xcenter + diameter / 2)
+        Dim rBottom As Single = Me._originY + scale * (-ycenter + diameter / 2)
+        _bufferedGraphics.Graphics.FillEllipse(brush, rleft, rtop, rRight - rleft, rBottom - rtop)
+        If CBool(plotWire) Then _bufferedGraphics.Graphics.DrawEllipse(pen, rleft, rtop, rRight - rleft, rBottom - rtop)
+    End Sub
 
     ''' <summary>
     ''' ترسیم متوازیالاضلاع

@@ -236,6 +236,14 @@ Public Class graphics2dLORNETIA
 
         _bufferedGraphics.Graphics.DrawEllipse(pen, x1, y1, x2 - x1, y2 - y1)
     End Sub
+    Sub drawFillCircle(pen, brush, diameter, scale, xcenter, ycenter, Optional plotWire = True)
+        Dim x1 As Single = _originX - scale * (-xcenter + diameter / 2)
+        Dim y1 As Single = _originY - scale * (ycenter + diameter / 2)
+        Dim x2 As Single = _originX + scale * (xcenter + diameter / 2)
+        Dim y2 As Single = _originY + scale * (-ycenter + diameter / 2)
+        _bufferedGraphics.Graphics.FillEllipse(brush, x1, y1, x2 - x1, y2 - y1)
+        If CBool(plotWire) Then _bufferedGraphics.Graphics.DrawEllipse(pen, x1, y1, x2 - x1, y2 - y1)
+    End Sub
 
     Sub drawFillQuad(pen, brush, b, h, theta, scaleX, scaleY, xcenter, ycenter)
         theta = -theta

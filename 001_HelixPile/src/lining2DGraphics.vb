@@ -353,6 +353,14 @@ Public Class lining2DGraphics
         Dim y2 As Single = Me._centerY + scale * (-ycenter + diameter / 2)
         Me._bufferedGraphics.Graphics.DrawEllipse(pen, x1, y1, x2 - x1, y2 - y1)
     End Sub
+    Public Sub drawFillCircle(pen, brush, diameter, scale, xcenter, ycenter, Optional ByVal plotWire = True)
+        Dim x1 As Single = Me._centerX - scale * (-xcenter + diameter / 2)
+        Dim y1 As Single = Me._centerY - scale * (ycenter + diameter / 2)
+        Dim x2 As Single = Me._centerX + scale * (xcenter + diameter / 2)
+        Dim y2 As Single = Me._centerY + scale * (-ycenter + diameter / 2)
+        Me._bufferedGraphics.Graphics.FillEllipse(brush, x1, y1, x2 - x1, y2 - y1)
+        If CBool(plotWire) Then Me._bufferedGraphics.Graphics.DrawEllipse(pen, x1, y1, x2 - x1, y2 - y1)
+    End Sub
     Public Sub drawFillQuad(pen, brush, b, h, theta, scaleX, scaleY, xcenter, ycenter)
         theta = -theta
         Dim temp(3) As Point
