@@ -405,6 +405,10 @@ Partial Public Class FRM_HelicalPileSupport
 
     End Sub
 
+    Public Sub GraphicsUpdate()
+        PilePictureBox.Invalidate()
+    End Sub
+
     Private Sub PictureBox1_Paint(sender As Object, e As PaintEventArgs) Handles PilePictureBox.Paint
 
         Select Case SectionComboBox.SelectedIndex

@@ -2,6 +2,7 @@ Partial Public Class FormMainNew
     Inherits System.Windows.Forms.UserControl
     Dim SelectedSupportIndex As Integer
     Dim SelectedSurchargeIndex As Integer
+    Dim b_EsistonoMenu, b_EsistonoMenuFiles As Boolean
 
     Public Sub DetectMouseIsOver_ToolTip()
         Dim HasToolTip As Boolean
