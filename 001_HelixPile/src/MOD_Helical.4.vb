@@ -1,4 +1,6 @@
 Partial Module MOD_Helical
+    ' Which helical pile results the drawings show (the reports set them for their sketch and restore them).
+    Public Show_ResultControling, Show_ResultCylinder, Show_ResultPlates, Show_ResultTension As Boolean
     Partial Public Class HelicPlateResults
 
         Public Sub DrawResult(ByRef MyN As Integer, ByRef g As Graphics, ByRef H As Helical_Pile, Xo As Integer, Yo As Integer, ByRef MyG As GraphSetting, MyI As ProjectInformation, ByVal MyPen As Pen, ByRef SCLR As Double, ByRef RTYPE As Integer, ByRef OptShowInTension As Boolean, ByRef OptPlaceTextAtBottom As Boolean, ByRef MyFont As Font)
