@@ -10,29 +10,29 @@ Partial Module MOD_Helical
         Public Shared Function GetDeepFoundationTypeConstant(ByVal foundationTypeCode As String) As Integer
 
             ' A null code is treated like a blank one and gives Unknown, not -1.
-            If foundationTypeCode Is Nothing Then Return DeepFoundationTypeConstant.Unknown
+            If foundationTypeCode Is Nothing Then Return DeepFoundationTypeCode_NotDefined
 
             ' Surrounding spaces and letter case are ignored, so " hel " matches "HEL". Blank
             ' input gives Unknown. Any other unmatched code falls through to -1.
             Select Case foundationTypeCode.Trim.ToUpper
-                Case "" : Return DeepFoundationTypeConstant.Unknown
-                Case "AC" : Return DeepFoundationTypeConstant.Auger_Cast_in_Place
-                Case "BC" : Return DeepFoundationTypeConstant.Bored_Cast_in_Place
-                Case "CC" : Return DeepFoundationTypeConstant.CastinPlace_Cased
-                Case "CMP" : Return DeepFoundationTypeConstant.Steel_Pipe_Pile
-                Case "FC" : Return DeepFoundationTypeConstant.FullDisplacement_Cast_in_Place
-                Case "HEL" : Return DeepFoundationTypeConstant.Helical
-                Case "M" : Return DeepFoundationTypeConstant.Micropile
-                Case "MI" : Return DeepFoundationTypeConstant.MicroPile_IBO
-                Case "OC" : Return DeepFoundationTypeConstant.Open_Cast_in_Place
-                Case "RC" : Return DeepFoundationTypeConstant.Rammed_Cast_in_Place
-                Case "SC" : Return DeepFoundationTypeConstant.StemConcrete
-                Case "SH" : Return DeepFoundationTypeConstant.Driven_Cast_in_Place_Shell
-                Case "SP" : Return DeepFoundationTypeConstant.Steel_H_Pile
-                Case "SPC" : Return DeepFoundationTypeConstant.Driven_Cast_in_Place_Closed
-                Case "SPO" : Return DeepFoundationTypeConstant.Driven_Cast_in_Place_Open
-                Case "ST" : Return DeepFoundationTypeConstant.Steel_Tube_Pile
-                Case "T" : Return DeepFoundationTypeConstant.Timber
+                Case "" : Return DeepFoundationTypeCode_NotDefined
+                Case "AC" : Return DeepFoundationTypeCode_AC
+                Case "BC" : Return DeepFoundationTypeCode_BC
+                Case "CC" : Return DeepFoundationTypeCode_CC
+                Case "CMP" : Return DeepFoundationTypeCode_CMP
+                Case "FC" : Return DeepFoundationTypeCode_FC
+                Case "HEL" : Return DeepFoundationTypeCode_HEL
+                Case "M" : Return DeepFoundationTypeCode_M
+                Case "MI" : Return DeepFoundationTypeCode_MI
+                Case "OC" : Return DeepFoundationTypeCode_OC
+                Case "RC" : Return DeepFoundationTypeCode_RC
+                Case "SC" : Return DeepFoundationTypeCode_SC
+                Case "SH" : Return DeepFoundationTypeCode_SH
+                Case "SP" : Return DeepFoundationTypeCode_SP
+                Case "SPC" : Return DeepFoundationTypeCode_SPC
+                Case "SPO" : Return DeepFoundationTypeCode_SPO
+                Case "ST" : Return DeepFoundationTypeCode_ST
+                Case "T" : Return DeepFoundationTypeCode_T
 
             End Select
 
@@ -51,9 +51,9 @@ Partial Module MOD_Helical
         ''' </summary>
         Public Shared Function DisplacementLocationCode(ByVal codeValue As Integer) As String
             Select Case codeValue
-                Case DisplacementLocationConstant.TopOfPile : Return "T"
-                Case DisplacementLocationConstant.BottomOfPile : Return "B"
-                Case DisplacementLocationConstant.LoadTransferSegment : Return "S"
+                Case DisplacementLocationCode_T : Return "T"
+                Case DisplacementLocationCode_B : Return "B"
+                Case DisplacementLocationCode_S : Return "S"
                 ' "Not Defined" is returned in place of a one-letter code. Feeding it back to
                 ' GetDisplacementLocationConstant gives -1.
                 Case Else : Return "Not Defined"
@@ -65,9 +65,9 @@ Partial Module MOD_Helical
         ''' </summary>
         Public Shared Function DisplacementLocationDescription(ByVal codeValue As Integer) As String
             Select Case codeValue
-                Case DisplacementLocationConstant.TopOfPile : Return "Top of Pile"
-                Case DisplacementLocationConstant.BottomOfPile : Return "Bottom of Pile"
-                Case DisplacementLocationConstant.LoadTransferSegment : Return "Load Transfer Segment"
+                Case DisplacementLocationCode_T : Return "Top of Pile"
+                Case DisplacementLocationCode_B : Return "Bottom of Pile"
+                Case DisplacementLocationCode_S : Return "Load Transfer Segment"
                 Case Else : Return "Not Defined"
             End Select
         End Function
@@ -79,9 +79,9 @@ Partial Module MOD_Helical
             ' locationCode must not be Nothing, since Trim is called on it directly. Unmatched
             ' codes give -1.
             Select Case locationCode.Trim.ToUpper
-                Case "T" : Return DisplacementLocationConstant.TopOfPile
-                Case "B" : Return DisplacementLocationConstant.BottomOfPile
-                Case "S" : Return DisplacementLocationConstant.LoadTransferSegment
+                Case "T" : Return DisplacementLocationCode_T
+                Case "B" : Return DisplacementLocationCode_B
+                Case "S" : Return DisplacementLocationCode_S
                 Case Else : Return -1
             End Select
         End Function
@@ -95,15 +95,15 @@ Partial Module MOD_Helical
         ''' </summary>
         Public Shared Function DriveSequenceCodeShortDescription(ByVal codeValue As Integer) As String
             Select Case codeValue
-                Case DriveSequenceConstant.Unknown : Return "UNK"
-                Case DriveSequenceConstant.InitialDrive : Return "INIT"
-                Case DriveSequenceConstant.Restrike_1 : Return "RD1"
-                Case DriveSequenceConstant.Restrike_2 : Return "RD2"
-                Case DriveSequenceConstant.Restrike_3 : Return "RD3"
-                Case DriveSequenceConstant.Restrike_4 : Return "RD4"
-                Case DriveSequenceConstant.Restrike_5 : Return "RD5"
-                Case DriveSequenceConstant.Restrike_6 : Return "RD6"
-                Case DriveSequenceConstant.Restrike_7 : Return "RD7"
+                Case DriveSequenceCode_UNK : Return "UNK"
+                Case DriveSequenceCode_INIT : Return "INIT"
+                Case DriveSequenceCode_RD1 : Return "RD1"
+                Case DriveSequenceCode_RD2 : Return "RD2"
+                Case DriveSequenceCode_RD3 : Return "RD3"
+                Case DriveSequenceCode_RD4 : Return "RD4"
+                Case DriveSequenceCode_RD5 : Return "RD5"
+                Case DriveSequenceCode_RD6 : Return "RD6"
+                Case DriveSequenceCode_RD7 : Return "RD7"
                 ' Any unmatched value, including -1 from GetDriveSequenceConstant, shows as "UNK".
                 ' Converting that back gives Unknown, not -1.
                 Case Else : Return "UNK"
@@ -115,15 +115,15 @@ Partial Module MOD_Helical
         ''' </summary>
         Public Shared Function DriveSequenceDescription(ByVal codeValue As Integer) As String
             Select Case codeValue
-                Case DriveSequenceConstant.Unknown : Return "Sequence Unknown"
-                Case DriveSequenceConstant.InitialDrive : Return "Initial Drive"
-                Case DriveSequenceConstant.Restrike_1 : Return "Restrike 1"
-                Case DriveSequenceConstant.Restrike_2 : Return "Restrike 2"
-                Case DriveSequenceConstant.Restrike_3 : Return "Restrike 3"
-                Case DriveSequenceConstant.Restrike_4 : Return "Restrike 4"
-                Case DriveSequenceConstant.Restrike_5 : Return "Restrike 5"
-                Case DriveSequenceConstant.Restrike_6 : Return "Restrike 6"
-                Case DriveSequenceConstant.Restrike_7 : Return "Restrike 7"
+                Case DriveSequenceCode_UNK : Return "Sequence Unknown"
+                Case DriveSequenceCode_INIT : Return "Initial Drive"
+                Case DriveSequenceCode_RD1 : Return "Restrike 1"
+                Case DriveSequenceCode_RD2 : Return "Restrike 2"
+                Case DriveSequenceCode_RD3 : Return "Restrike 3"
+                Case DriveSequenceCode_RD4 : Return "Restrike 4"
+                Case DriveSequenceCode_RD5 : Return "Restrike 5"
+                Case DriveSequenceCode_RD6 : Return "Restrike 6"
+                Case DriveSequenceCode_RD7 : Return "Restrike 7"
                 ' Kept the same as the Unknown case, so unmatched values read as unknown.
                 Case Else : Return "Sequence Unknown"
             End Select
@@ -136,15 +136,15 @@ Partial Module MOD_Helical
             ' sequenceCode must not be Nothing. Blank and "UNK" both map to Unknown, while other
             ' unmatched text gives -1.
             Select Case sequenceCode.Trim.ToUpper
-                Case "", "UNK" : Return DriveSequenceConstant.Unknown
-                Case "INIT" : Return DriveSequenceConstant.InitialDrive
-                Case "RD1" : Return DriveSequenceConstant.Restrike_1
-                Case "RD2" : Return DriveSequenceConstant.Restrike_2
-                Case "RD3" : Return DriveSequenceConstant.Restrike_3
-                Case "RD4" : Return DriveSequenceConstant.Restrike_4
-                Case "RD5" : Return DriveSequenceConstant.Restrike_5
-                Case "RD6" : Return DriveSequenceConstant.Restrike_6
-                Case "RD7" : Return DriveSequenceConstant.Restrike_7
+                Case "", "UNK" : Return DriveSequenceCode_UNK
+                Case "INIT" : Return DriveSequenceCode_INIT
+                Case "RD1" : Return DriveSequenceCode_RD1
+                Case "RD2" : Return DriveSequenceCode_RD2
+                Case "RD3" : Return DriveSequenceCode_RD3
+                Case "RD4" : Return DriveSequenceCode_RD4
+                Case "RD5" : Return DriveSequenceCode_RD5
+                Case "RD6" : Return DriveSequenceCode_RD6
+                Case "RD7" : Return DriveSequenceCode_RD7
                 Case Else : Return -1
             End Select
         End Function
@@ -161,21 +161,21 @@ Partial Module MOD_Helical
             ' these cases shows as "UNK".
             Select Case codeValue
 
-                Case DriveSequence2Constant.TreatNullAsUnknown : Return "UNK"
-                Case DriveSequence2Constant.BegOfDrive : Return "BOD"
-                Case DriveSequence2Constant.BegOfDrive2 : Return "BOD2"
-                Case DriveSequence2Constant.BegOfRestr1 : Return "BOR1"
-                Case DriveSequence2Constant.BegOfRestr2 : Return "BOR2"
-                Case DriveSequence2Constant.BegOfRestr3 : Return "BOR3"
-                Case DriveSequence2Constant.BegOfRestr4 : Return "BOR4"
-                Case DriveSequence2Constant.BegOfRestr5 : Return "BOR5"
-                Case DriveSequence2Constant.BegOfRestr6 : Return "BOR6"
+                Case DriveSequence2Code_UNK : Return "UNK"
+                Case DriveSequence2Code_BOD : Return "BOD"
+                Case DriveSequence2Code_BOD2 : Return "BOD2"
+                Case DriveSequence2Code_BOR1 : Return "BOR1"
+                Case DriveSequence2Code_BOR2 : Return "BOR2"
+                Case DriveSequence2Code_BOR3 : Return "BOR3"
+                Case DriveSequence2Code_BOR4 : Return "BOR4"
+                Case DriveSequence2Code_BOR5 : Return "BOR5"
+                Case DriveSequence2Code_BOR6 : Return "BOR6"
 
-                Case DriveSequence2Constant.EndOfDrive : Return "EOD"
-                Case DriveSequence2Constant.EndOfRestr1 : Return "EOR1"
-                Case DriveSequence2Constant.EndOfRestr2 : Return "EOR2"
-                Case DriveSequence2Constant.EndOfRestr3 : Return "EOR3"
-                Case DriveSequence2Constant.EndOfRestr4 : Return "EOR4"
+                Case DriveSequence2Code_EOD : Return "EOD"
+                Case DriveSequence2Code_EOR1 : Return "EOR1"
+                Case DriveSequence2Code_EOR2 : Return "EOR2"
+                Case DriveSequence2Code_EOR3 : Return "EOR3"
+                Case DriveSequence2Code_EOR4 : Return "EOR4"
 
                 Case Else : Return "UNK"
             End Select
@@ -186,27 +186,27 @@ Partial Module MOD_Helical
         ''' </summary>
         Public Shared Function DriveSequence2Description(ByVal codeValue As Integer) As String
             Select Case codeValue
-                Case DriveSequence2Constant.TreatNullAsUnknown : Return "Unknown"
+                Case DriveSequence2Code_UNK : Return "Unknown"
 
 
                 ' The beginning of the initial drive is described as "Initial Drive", not
                 ' "Beginning of Initial Drive".
-                Case DriveSequence2Constant.BegOfDrive : Return "Initial Drive"
-                Case DriveSequence2Constant.BegOfDrive2 : Return "Initial Drive 2"
+                Case DriveSequence2Code_BOD : Return "Initial Drive"
+                Case DriveSequence2Code_BOD2 : Return "Initial Drive 2"
 
-                Case DriveSequence2Constant.BegOfRestr1 : Return "Beginning of Restrike 1"
-                Case DriveSequence2Constant.BegOfRestr2 : Return "Beginning of Restrike 2"
-                Case DriveSequence2Constant.BegOfRestr3 : Return "Beginning of Restrike 3"
-                Case DriveSequence2Constant.BegOfRestr4 : Return "Beginning of Restrike 4"
-                Case DriveSequence2Constant.BegOfRestr5 : Return "Beginning of Restrike 5"
-                Case DriveSequence2Constant.BegOfRestr6 : Return "Beginning of Restrike 6"
+                Case DriveSequence2Code_BOR1 : Return "Beginning of Restrike 1"
+                Case DriveSequence2Code_BOR2 : Return "Beginning of Restrike 2"
+                Case DriveSequence2Code_BOR3 : Return "Beginning of Restrike 3"
+                Case DriveSequence2Code_BOR4 : Return "Beginning of Restrike 4"
+                Case DriveSequence2Code_BOR5 : Return "Beginning of Restrike 5"
+                Case DriveSequence2Code_BOR6 : Return "Beginning of Restrike 6"
 
 
-                Case DriveSequence2Constant.EndOfDrive : Return "End of Initial Drive"
-                Case DriveSequence2Constant.EndOfRestr1 : Return "End of Restrike 1"
-                Case DriveSequence2Constant.EndOfRestr2 : Return "End of Restrike 2"
-                Case DriveSequence2Constant.EndOfRestr3 : Return "End of Restrike 3"
-                Case DriveSequence2Constant.EndOfRestr4 : Return "End of Restrike 4"
+                Case DriveSequence2Code_EOD : Return "End of Initial Drive"
+                Case DriveSequence2Code_EOR1 : Return "End of Restrike 1"
+                Case DriveSequence2Code_EOR2 : Return "End of Restrike 2"
+                Case DriveSequence2Code_EOR3 : Return "End of Restrike 3"
+                Case DriveSequence2Code_EOR4 : Return "End of Restrike 4"
 
                 Case Else : Return "Unknown"
             End Select
@@ -219,23 +219,23 @@ Partial Module MOD_Helical
             ' sequence2Code must not be Nothing. Blank and "UNK" map to TreatNullAsUnknown, while
             ' other unmatched text gives -1.
             Select Case sequence2Code.Trim.ToUpper
-                Case "", "UNK" : Return DriveSequence2Constant.TreatNullAsUnknown
+                Case "", "UNK" : Return DriveSequence2Code_UNK
 
-                Case "BOD" : Return DriveSequence2Constant.BegOfDrive
-                Case "BOD2" : Return DriveSequence2Constant.BegOfDrive2
+                Case "BOD" : Return DriveSequence2Code_BOD
+                Case "BOD2" : Return DriveSequence2Code_BOD2
 
-                Case "BOR1" : Return DriveSequence2Constant.BegOfRestr1
-                Case "BOR2" : Return DriveSequence2Constant.BegOfRestr2
-                Case "BOR3" : Return DriveSequence2Constant.BegOfRestr3
-                Case "BOR4" : Return DriveSequence2Constant.BegOfRestr4
-                Case "BOR5" : Return DriveSequence2Constant.BegOfRestr5
-                Case "BOR6" : Return DriveSequence2Constant.BegOfRestr6
+                Case "BOR1" : Return DriveSequence2Code_BOR1
+                Case "BOR2" : Return DriveSequence2Code_BOR2
+                Case "BOR3" : Return DriveSequence2Code_BOR3
+                Case "BOR4" : Return DriveSequence2Code_BOR4
+                Case "BOR5" : Return DriveSequence2Code_BOR5
+                Case "BOR6" : Return DriveSequence2Code_BOR6
 
-                Case "EOD" : Return DriveSequence2Constant.EndOfDrive
-                Case "EOR1" : Return DriveSequence2Constant.EndOfRestr1
-                Case "EOR2" : Return DriveSequence2Constant.EndOfRestr2
-                Case "EOR3" : Return DriveSequence2Constant.EndOfRestr3
-                Case "EOR4" : Return DriveSequence2Constant.EndOfRestr4
+                Case "EOD" : Return DriveSequence2Code_EOD
+                Case "EOR1" : Return DriveSequence2Code_EOR1
+                Case "EOR2" : Return DriveSequence2Code_EOR2
+                Case "EOR3" : Return DriveSequence2Code_EOR3
+                Case "EOR4" : Return DriveSequence2Code_EOR4
 
                 Case Else : Return -1
             End Select
@@ -251,29 +251,29 @@ Partial Module MOD_Helical
         ''' </summary>
         Public Shared Function GetPileTipTreatmentCode(ByVal tipTreatmentType As Integer) As String
             Select Case tipTreatmentType
-                Case PileTipTreatmentConstant.T_UNK : Return PileTipTreatmentCode_T_UNK
-                Case PileTipTreatmentConstant.SH_DS : Return PileTipTreatmentCode_SH_DS
-                Case PileTipTreatmentConstant.SH_HPP : Return PileTipTreatmentCode_SH_HPP
-                Case PileTipTreatmentConstant.SH_HPT : Return PileTipTreatmentCode_SH_HPT
-                Case PileTipTreatmentConstant.SH_NONE : Return PileTipTreatmentCode_SH_NONE
-                Case PileTipTreatmentConstant.SH_OTHER : Return PileTipTreatmentCode_SH_OTHER
-                Case PileTipTreatmentConstant.SPC_CP : Return PileTipTreatmentCode_SPC_CP
-                Case PileTipTreatmentConstant.SPC_CTDT : Return PileTipTreatmentCode_SPC_CTDT
-                Case PileTipTreatmentConstant.SPC_CTTP : Return PileTipTreatmentCode_SPC_CTTP
-                Case PileTipTreatmentConstant.SPC_CTTR : Return PileTipTreatmentCode_SPC_CTTR
-                Case PileTipTreatmentConstant.SPC_NONE : Return PileTipTreatmentCode_SPC_NONE
-                Case PileTipTreatmentConstant.SPC_OTHER : Return PileTipTreatmentCode_SPC_OTHER
-                Case PileTipTreatmentConstant.SPC_RC : Return PileTipTreatmentCode_SPC_RC
-                Case PileTipTreatmentConstant.SPO_CSI : Return PileTipTreatmentCode_SPO_CSI
-                Case PileTipTreatmentConstant.SPO_CSO : Return PileTipTreatmentCode_SPO_CSO
-                Case PileTipTreatmentConstant.SPO_CSU : Return PileTipTreatmentCode_SPO_CSU
-                Case PileTipTreatmentConstant.SPO_NONE : Return PileTipTreatmentCode_SPO_NONE
-                Case PileTipTreatmentConstant.SPO_OTHER : Return PileTipTreatmentCode_SPO_OTHER
-                Case PileTipTreatmentConstant.SPO_TWB : Return PileTipTreatmentCode_SPO_TWB
-                Case PileTipTreatmentConstant.T_NONE : Return PileTipTreatmentCode_T_NONE
-                Case PileTipTreatmentConstant.T_OTHER : Return PileTipTreatmentCode_T_OTHER
-                Case PileTipTreatmentConstant.T_PB : Return PileTipTreatmentCode_T_PB
-                Case PileTipTreatmentConstant.T_PP : Return PileTipTreatmentCode_T_PP
+                Case PileTipTreatment_UNK : Return PileTipTreatmentCode_T_UNK
+                Case PileTipTreatment_SH_DS : Return PileTipTreatmentCode_SH_DS
+                Case PileTipTreatment_SH_HPP : Return PileTipTreatmentCode_SH_HPP
+                Case PileTipTreatment_SH_HPT : Return PileTipTreatmentCode_SH_HPT
+                Case PileTipTreatment_SH_NONE : Return PileTipTreatmentCode_SH_NONE
+                Case PileTipTreatment_SH_OTHER : Return PileTipTreatmentCode_SH_OTHER
+                Case PileTipTreatment_SPC_CP : Return PileTipTreatmentCode_SPC_CP
+                Case PileTipTreatment_SPC_CTDT : Return PileTipTreatmentCode_SPC_CTDT
+                Case PileTipTreatment_SPC_CTTP : Return PileTipTreatmentCode_SPC_CTTP
+                Case PileTipTreatment_SPC_CTTR : Return PileTipTreatmentCode_SPC_CTTR
+                Case PileTipTreatment_SPC_NONE : Return PileTipTreatmentCode_SPC_NONE
+                Case PileTipTreatment_SPC_OTHER : Return PileTipTreatmentCode_SPC_OTHER
+                Case PileTipTreatment_SPC_RC : Return PileTipTreatmentCode_SPC_RC
+                Case PileTipTreatment_SPO_CSI : Return PileTipTreatmentCode_SPO_CSI
+                Case PileTipTreatment_SPO_CSO : Return PileTipTreatmentCode_SPO_CSO
+                Case PileTipTreatment_SPO_CSU : Return PileTipTreatmentCode_SPO_CSU
+                Case PileTipTreatment_SPO_NONE : Return PileTipTreatmentCode_SPO_NONE
+                Case PileTipTreatment_SPO_OTHER : Return PileTipTreatmentCode_SPO_OTHER
+                Case PileTipTreatment_SPO_TWB : Return PileTipTreatmentCode_SPO_TWB
+                Case PileTipTreatment_T_NONE : Return PileTipTreatmentCode_T_NONE
+                Case PileTipTreatment_T_OTHER : Return PileTipTreatmentCode_T_OTHER
+                Case PileTipTreatment_T_PB : Return PileTipTreatmentCode_T_PB
+                Case PileTipTreatment_T_PP : Return PileTipTreatmentCode_T_PP
                 ' An unmatched value, including -1, gets the T_UNK code whatever its family.
                 Case Else : Return PileTipTreatmentCode_T_UNK
             End Select
@@ -286,29 +286,29 @@ Partial Module MOD_Helical
             Select Case tipTreatmentType
                 ' NONE, OTHER and UNK use fixed text here rather than description constants, so
                 ' every family reads the same.
-                Case PileTipTreatmentConstant.T_UNK : Return "Unknown"
-                Case PileTipTreatmentConstant.SH_DS : Return PileTipTreatmentDesc_SH_DS
-                Case PileTipTreatmentConstant.SH_HPP : Return PileTipTreatmentDesc_SH_HPP
-                Case PileTipTreatmentConstant.SH_HPT : Return PileTipTreatmentDesc_SH_HPT
-                Case PileTipTreatmentConstant.SH_NONE : Return "None"
-                Case PileTipTreatmentConstant.SH_OTHER : Return "Other"
-                Case PileTipTreatmentConstant.SPC_CP : Return PileTipTreatmentDesc_SPC_CP
-                Case PileTipTreatmentConstant.SPC_CTDT : Return PileTipTreatmentDesc_SPC_CTDT
-                Case PileTipTreatmentConstant.SPC_CTTP : Return PileTipTreatmentDesc_SPC_CTTP
-                Case PileTipTreatmentConstant.SPC_CTTR : Return PileTipTreatmentDesc_SPC_CTTR
-                Case PileTipTreatmentConstant.SPC_NONE : Return "None"
-                Case PileTipTreatmentConstant.SPC_OTHER : Return "Other"
-                Case PileTipTreatmentConstant.SPC_RC : Return PileTipTreatmentDesc_SPC_RC
-                Case PileTipTreatmentConstant.SPO_CSI : Return PileTipTreatmentDesc_SPO_CSI
-                Case PileTipTreatmentConstant.SPO_CSO : Return PileTipTreatmentDesc_SPO_CSO
-                Case PileTipTreatmentConstant.SPO_CSU : Return PileTipTreatmentDesc_SPO_CSU
-                Case PileTipTreatmentConstant.SPO_NONE : Return "None"
-                Case PileTipTreatmentConstant.SPO_OTHER : Return "Other"
-                Case PileTipTreatmentConstant.SPO_TWB : Return PileTipTreatmentDesc_SPO_TWB
-                Case PileTipTreatmentConstant.T_NONE : Return "None"
-                Case PileTipTreatmentConstant.T_OTHER : Return "Other"
-                Case PileTipTreatmentConstant.T_PB : Return PileTipTreatmentDesc_T_PB
-                Case PileTipTreatmentConstant.T_PP : Return PileTipTreatmentDesc_T_PP
+                Case PileTipTreatment_UNK : Return "Unknown"
+                Case PileTipTreatment_SH_DS : Return PileTipTreatmentDesc_SH_DS
+                Case PileTipTreatment_SH_HPP : Return PileTipTreatmentDesc_SH_HPP
+                Case PileTipTreatment_SH_HPT : Return PileTipTreatmentDesc_SH_HPT
+                Case PileTipTreatment_SH_NONE : Return "None"
+                Case PileTipTreatment_SH_OTHER : Return "Other"
+                Case PileTipTreatment_SPC_CP : Return PileTipTreatmentDesc_SPC_CP
+                Case PileTipTreatment_SPC_CTDT : Return PileTipTreatmentDesc_SPC_CTDT
+                Case PileTipTreatment_SPC_CTTP : Return PileTipTreatmentDesc_SPC_CTTP
+                Case PileTipTreatment_SPC_CTTR : Return PileTipTreatmentDesc_SPC_CTTR
+                Case PileTipTreatment_SPC_NONE : Return "None"
+                Case PileTipTreatment_SPC_OTHER : Return "Other"
+                Case PileTipTreatment_SPC_RC : Return PileTipTreatmentDesc_SPC_RC
+                Case PileTipTreatment_SPO_CSI : Return PileTipTreatmentDesc_SPO_CSI
+                Case PileTipTreatment_SPO_CSO : Return PileTipTreatmentDesc_SPO_CSO
+                Case PileTipTreatment_SPO_CSU : Return PileTipTreatmentDesc_SPO_CSU
+                Case PileTipTreatment_SPO_NONE : Return "None"
+                Case PileTipTreatment_SPO_OTHER : Return "Other"
+                Case PileTipTreatment_SPO_TWB : Return PileTipTreatmentDesc_SPO_TWB
+                Case PileTipTreatment_T_NONE : Return "None"
+                Case PileTipTreatment_T_OTHER : Return "Other"
+                Case PileTipTreatment_T_PB : Return PileTipTreatmentDesc_T_PB
+                Case PileTipTreatment_T_PP : Return PileTipTreatmentDesc_T_PP
                 Case Else : Return "Unknown"
             End Select
         End Function
