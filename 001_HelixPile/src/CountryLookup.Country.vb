@@ -64,12 +64,13 @@ Partial Module CountryLookup
         Botswana
         BurkinaFaso
         Burundi
-        Cabo
+        Cabo_Verde_
         Cameroon
         CentraAfricanRepublic
         Chad
         Comoros
         Congo
+        Congo_DemocraticRepublicOfTheCongo
         Djibouti
         Egypt
         EquatorialGuinea
@@ -81,7 +82,7 @@ Partial Module CountryLookup
         Ghana
         Guinea
         GuineaBissau
-        C
+        Côte_DIvoire
         Kenya
         Lesotho
         Liberia
@@ -177,7 +178,7 @@ Partial Module CountryLookup
         SriLanka
         Syria
         Thailand
-        Timor
+        Timor_Leste_formerlyEastTimor
         Turkey
         UnitedArabEmirates
         Vietnam
