@@ -379,7 +379,7 @@ Partial Module AlignmentModule
         Public EndSide As Integer = -1
         Public Weight As Integer = -1
         Public SecondPointIndex As Integer = -1
-        Shared Function ConnectPoints(ByRef p1 As NodeTools.Node, ByRef p2 As NodeTools.Node, ByRef p3 As NodeTools.Node, ByRef p4 As NodeTools.Node, Optional ByVal AngTolerance As Double = PI / 2, Optional ByVal MINSTLENGTH As Double = 500) As Object
+        Shared Function ConnectPoints(ByRef p1 As NodeTools.Node, ByRef p2 As NodeTools.Node, ByRef p3 As NodeTools.Node, ByRef p4 As NodeTools.Node, Optional ByVal AngTolerance As Double = Math.PI / 2, Optional ByVal MINSTLENGTH As Double = 500) As Object
             Dim ANG As Double = GeometryHelpers.FindAnglefromX(p1, p2)
             Dim ang2 As Double = GeometryHelpers.FindAnglefromX(p3, p4)
             Dim angall As Double = Math.Abs(ANG - ang2)
@@ -391,7 +391,7 @@ Partial Module AlignmentModule
 
         End Function
 
-        Shared Function StationsConnectionCheck(ByRef n1 As SlabReinforcement.SlabPoint, ByRef n2 As SlabReinforcement.SlabPoint, ByRef n3 As SlabReinforcement.SlabPoint, ByRef n4 As SlabReinforcement.SlabPoint, ByRef list1 As List(Of Integer), ByRef list2 As List(Of Integer), Optional ByVal MinStationLength As Double = 500, Optional ByVal MaxStationLength As Double = 3000, Optional ByVal AngTolerance As Double = PI / 2, Optional ByVal MaxAngBetweenTunnels As Double = PI / 180 * 60) As Object
+        Shared Function StationsConnectionCheck(ByRef n1 As SlabReinforcement.SlabPoint, ByRef n2 As SlabReinforcement.SlabPoint, ByRef n3 As SlabReinforcement.SlabPoint, ByRef n4 As SlabReinforcement.SlabPoint, ByRef list1 As List(Of Integer), ByRef list2 As List(Of Integer), Optional ByVal MinStationLength As Double = 500, Optional ByVal MaxStationLength As Double = 3000, Optional ByVal AngTolerance As Double = Math.PI / 2, Optional ByVal MaxAngBetweenTunnels As Double = Math.PI / 180 * 60) As Object
             While AngTolerance > twopi
                 AngTolerance -= twopi
             End While
@@ -415,11 +415,11 @@ Partial Module AlignmentModule
             Dim tlok As Double = ANG - ang2_
 
 
-            While tlok > PI + 50 * rad
+            While tlok > Math.PI + 50 * rad
                 tlok -= twopi
             End While
             Dim tlok2 As Double = ANG - ang3_
-            While tlok2 >= PI + 50 * rad
+            While tlok2 >= Math.PI + 50 * rad
                 tlok2 -= twopi
             End While
 
@@ -445,7 +445,7 @@ Partial Module AlignmentModule
                     Dim ang21 As Double = GeometryHelpers.FindAnglefromX(n4, n2)
 
                     Dim tlok3 As Double = ANG - ang21
-                    While tlok3 >= PI + 51 * rad
+                    While tlok3 >= Math.PI + 51 * rad
                         tlok3 -= twopi
                     End While
                     If Math.Abs(tlok3) < Math.Abs(MaxAngBetweenTunnels) And getifnodescantconnect(n1, n2, n3, n4) Then

@@ -3,7 +3,7 @@ Partial Module BeamDesignHelpers
         Public Sub PassSupportCoordinates(ByRef st As SummaryTableBuilder.DesignSection, ByRef stageindex As Integer, ByRef BeamList As List(Of WaleSectionModule.WaleSection), ByRef BeamIndex As Integer, Optional ByRef WallStation As List(Of BeamJackModule.JackBeam) = Nothing, Optional ByRef ChannelSectionsB As List(Of TimberSectionLibrary.TimberSection) = Nothing, Optional ByRef sectionOptions As CountryLookup.ProjectModel = Nothing)
             Dim rot As Double
             Dim sprt As Integer = Supportindex
-            rot = st.Supports2(sprt).Angle * Pi / 180
+            rot = st.Supports2(sprt).Angle * Math.PI / 180
             Dim BM_Bf As Double
             Dim BM_D As Double
             Dim beamCount As Integer
@@ -37,8 +37,8 @@ Partial Module BeamDesignHelpers
             BM_D = BM_D * st.ProjectInfo.x
             EndCoff = EndCoff * st.ProjectInfo.x
             Me.Angle = Find_Angle(st, BeamList)
-            Dim tempangle As Double = (195 - Me.Angle) * Pi / 180
-            Dim Angle90 As Double = Me.Angle * Pi / 180
+            Dim tempangle As Double = (195 - Me.Angle) * Math.PI / 180
+            Dim Angle90 As Double = Me.Angle * Math.PI / 180
             Dim Lx As Double = BM_D / 11 * System.Math.Cos(Angle90) 'Distance moved to turn waler/channel on the thin edge-BM_D is the depth
             Dim Lz As Double = BM_Bf / 11 * System.Math.Sin(Angle90)
             Dim tempX As Double 'Temporary local variable to keep track of Base x coordinate 
@@ -79,9 +79,9 @@ Partial Module BeamDesignHelpers
                     Case 0, 1, 3
                         If st.Supports2(Supportindex).WallIndexEnd >= 0 Then
                             If Wallindex = st.Supports2(Supportindex).WallIndexEnd Then
-                                xOB = st.Supports2(Supportindex).X - st.Supports2(Supportindex).Lfree * System.Math.Cos(st.Supports2(Supportindex).Angle * Pi / 180)
+                                xOB = st.Supports2(Supportindex).X - st.Supports2(Supportindex).Lfree * System.Math.Cos(st.Supports2(Supportindex).Angle * Math.PI / 180)
                             End If
-                            tmpWR.X = st.Supports2(Supportindex).X - st.Supports2(Supportindex).Lfree * System.Math.Cos(st.Supports2(Supportindex).Angle * Pi / 180)
+                            tmpWR.X = st.Supports2(Supportindex).X - st.Supports2(Supportindex).Lfree * System.Math.Cos(st.Supports2(Supportindex).Angle * Math.PI / 180)
                         End If
                 End Select
             End If
@@ -189,11 +189,11 @@ Partial Module BeamDesignHelpers
             End If
             If DirectionAlongFace Then
                 Me.PositionZ = st.Supports2(sprt).Z
-                Dim anglex As Double = (Angle + 195) * Pi / 180
+                Dim anglex As Double = (Angle + 195) * Math.PI / 180
                 tempXface = Me.PositionX + BM_D * System.Math.Cos(anglex) / System.Math.Abs(System.Math.Cos(anglex)) / 11
             Else
                 Me.PositionZ = st.Supports2(sprt).Z + tempX * System.Math.Sin(Angle90)
-                tempXface = Me.PositionX + BM_D * System.Math.Cos(Me.Angle * Pi / 180) / System.Math.Abs(System.Math.Cos(Me.Angle * Pi / 180)) / 11
+                tempXface = Me.PositionX + BM_D * System.Math.Cos(Me.Angle * Math.PI / 180) / System.Math.Abs(System.Math.Cos(Me.Angle * Math.PI / 180)) / 11
             End If
             Try
                 If Wallindex = st.Supports2(Supportindex).WallIndex Then
@@ -207,7 +207,7 @@ Partial Module BeamDesignHelpers
                 If Math.Round(st.Walls(Wallindex).MyWall.W, 3) > Math.Round(st.GetWallSection(Wallindex, sectionOptions).mydiaphragm.Max_Dim * st.ProjectInfo.x, 3) Then
                     Dim addDiaphrn As Double = (st.Walls(Wallindex).MyWall.W - st.GetWallSection(Wallindex, sectionOptions).mydiaphragm.Max_Dim * st.ProjectInfo.x) * 14
                     If st.Supports2(Supportindex).Type > 3 = 0 Or st.Supports2(Supportindex).Type = 17 Then
-                        Dim sprtangle As Double = st.Supports2(Supportindex).Angle * Pi / 180
+                        Dim sprtangle As Double = st.Supports2(Supportindex).Angle * Math.PI / 180
                         Me.PositionX += addDiaphrn * System.Math.Cos(sprtangle) / System.Math.Abs(System.Math.Cos(sprtangle)) * System.Math.Cos(Angle) / System.Math.Abs(System.Math.Cos(Angle))
                         tempXface += addDiaphrn * System.Math.Cos(sprtangle) / System.Math.Abs(System.Math.Cos(sprtangle)) * System.Math.Cos(Angle) / System.Math.Abs(System.Math.Cos(Angle))
 

@@ -10,7 +10,7 @@ Partial Friend Class BeamElement
             Dim dd As Single
 
             If Beam.Type = SteelBeamType.HEA Or Beam.Type = SteelBeamType.IPE Or Beam.Type = SteelBeamType.U Then
-                Dim tempRot As Single = Beam.Rotation * pi / 180
+                Dim tempRot As Single = Beam.Rotation * Math.PI / 180
                 dd = Math.Abs(Math.Cos(tempRot)) * Beam.D + Math.Abs(Math.Sin(tempRot)) * Beam.bf
             Else
                 dd = Beam.D
@@ -48,7 +48,7 @@ Partial Friend Class BeamElement
     End Function
 
     Public Overrides Function getPerimeter(Optional scale As Single = 1, Optional sectionIndex As Integer = 0, Optional interpolate As Boolean = False) As Object
-        Dim DD As Single = pi * Depth
+        Dim DD As Single = Math.PI * Depth
 
         If HasConcreteSection = False Then DD = 0
 
@@ -65,14 +65,14 @@ Partial Friend Class BeamElement
             Dim DD2 = scale * (-CountryLookup.NonHelicalSections(sectionIndex) + Depth) + CountryLookup.NonHelicalSections(sectionIndex)
 
 
-            Dim vol As Single = pi * DD0 ^ 2 / 4 - pi * (DD0 - DD1 * 2) ^ 2 / 4
+            Dim vol As Single = Math.PI * DD0 ^ 2 / 4 - Math.PI * (DD0 - DD1 * 2) ^ 2 / 4
 
-            If solid = True Then vol = pi * DD0 ^ 2 / 4
+            If solid = True Then vol = Math.PI * DD0 ^ 2 / 4
 
             If DD2 >= DD0 Then
-                vol = pi * DD2 ^ 2 / 4
+                vol = Math.PI * DD2 ^ 2 / 4
             ElseIf DD2 < DD0 And DD2 > 0 And solid = False Then
-                vol += pi * DD2 ^ 2 / 4
+                vol += Math.PI * DD2 ^ 2 / 4
             End If
 
             getVolume = vol

@@ -33,7 +33,7 @@ Partial Module CalculationModule
             su_syz_s(n).Type = elmRaker
             su_syz_s(n).Index = 1
             'angle of support
-            alfa = Math.Atan((h - h0) / (l - l0)) * 180 / PI
+            alfa = Math.Atan((h - h0) / (l - l0)) * 180 / Math.PI
             If l0 > l Then
                 alfa = alfa + 180
             End If
@@ -64,7 +64,7 @@ Partial Module CalculationModule
             'activate support
             SummaryTableBuilder.ActivateSupportForStages(su_syz_s(n), False, True, stageIndex, k, k)
             'find X end position
-            If Math.Cos(su_syz_s(n).Angle * PI / 180) > BSM Then
+            If Math.Cos(su_syz_s(n).Angle * Math.PI / 180) > BSM Then
                 su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).MyWall(side).X
             ElseIf side = 0 Then
                 su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).Stages(stageIndex).b(1).X
@@ -128,7 +128,7 @@ Partial Module CalculationModule
             su_syz_s(n).Type = ELmPileL2
             su_syz_s(n).Index = 1
             'angle of support
-            alfa = Math.Atan((h - h0) / (l - l0)) * 180 / PI
+            alfa = Math.Atan((h - h0) / (l - l0)) * 180 / Math.PI
             If l0 > l Then
                 alfa = alfa + 180
             End If
@@ -181,7 +181,7 @@ Partial Module CalculationModule
             'to change section
             su_syz_s(n).Type = elmPileL2
             'find X end position
-            If Math.Cos(su_syz_s(n).Angle * PI / 180) > BSM Then
+            If Math.Cos(su_syz_s(n).Angle * Math.PI / 180) > BSM Then
                 su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).MyWall(side).X
             ElseIf side = 0 Then
                 su_syz_s(n).BaseOffset = pr.DesignSections(stageIndex).Stages(stageIndex).b(1).X
@@ -418,7 +418,7 @@ Partial Module CalculationModule
             su_syz_s(n).Type = nDec
             su_syz_s(n).Index = 1
             'angle of support
-            alfa = Math.Atan((h - h0) / (l - l0)) * 180 / PI
+            alfa = Math.Atan((h - h0) / (l - l0)) * 180 / Math.PI
             If l0 > l Then
                 alfa = alfa + 180
             End If

@@ -41,11 +41,11 @@ Partial Module CodeTables
         End Sub
         Function RecalculateArea(ByRef ap As Double, ByRef ref As ProjectInfoHelper.ProjectInfo2, Optional ByVal Aexist As Double = -1) As Double
             Dim Aout As Double
-            Dim Aholes As Double = PI / 4 * ap ^ 2 'full 
+            Dim Aholes As Double = Math.PI / 4 * ap ^ 2 'full 
             If Aexist > TOLERR Then Aholes = Aexist
             Select Case Shape
                 Case 0
-                    Aout = (ref.Span ^ 2) * (PI / 4 * (HelixDiameter ^ 2) - Aholes)
+                    Aout = (ref.Span ^ 2) * (Math.PI / 4 * (HelixDiameter ^ 2) - Aholes)
                 Case ShapeSquare 'Rectangular
                     Aout = (HelixDiameter * Width - Aholes) * ref.Span ^ 2
                 Case ShapeCircular
@@ -60,7 +60,7 @@ Partial Module CodeTables
         Function ReturnPerimeter(ByRef ref As ProjectInfoHelper.ProjectInfo2) As Double
             Select Case Shape
                 Case 0
-                    Return ref.Span * PI * HelixDiameter
+                    Return ref.Span * Math.PI * HelixDiameter
                 Case ShapeSquare, ShapeCircular
                     Return HelixDiameter * Width * ref.Span
                 Case ShapeComposite
@@ -92,7 +92,7 @@ Partial Module CodeTables
                  ByRef Dscale As GraphDrawing2.GraphSettings, ByVal PlateUnit As ProjectInfoHelper.ProjectInfo2, ByVal PlatePen As Pen)
             Dim scale11 As Double = Dscale.XScale
             Dim scaleH As Double = Dscale.YScale
-            Dim phi As Double = oGraph.Angle * PI / 180
+            Dim phi As Double = oGraph.Angle * Math.PI / 180
             Dim Dh As Double = Depth
             Select Case Shape
                 Case ShapeDouble
@@ -188,7 +188,7 @@ Partial Module CodeTables
         Sub Draw(ByRef lw As Integer, ByRef Graphic As Graphics, ByRef oGraph As PileModel, ByVal HzeroPix As Integer, ByVal VzeroPix As Integer, ByRef Dscale As GraphDrawing2.GraphSettings, ByVal PlateUnit As ProjectInfoHelper.ProjectInfo2, ByVal PlatePen As Pen)
             Dim scale11 As Double = Dscale.XScale
             Dim scaleH As Double = Dscale.YScale
-            Dim phi As Double = oGraph.Angle * PI / 180
+            Dim phi As Double = oGraph.Angle * Math.PI / 180
             Dim pcHorizontal As Double = 0.5 * scaleH * Pitch * PlateUnit.Span * Math.Cos(phi) + 0.5 * scale11 * Depth * PlateUnit.Span * Math.Sin(phi)
             Dim pcVertical As Double = 0.5 * scaleH * Pitch * PlateUnit.Span * Math.Sin(phi) + 0.5 * scale11 * Depth * PlateUnit.Span * Math.Cos(phi)
             Dim lineWidth As Double = Math.Max(2, scale11 * Thickness * PlateUnit.Span)
@@ -204,8 +204,8 @@ Partial Module CodeTables
         Sub ReturnDrawCoordinates(ByRef lw As Integer, ByRef oGraph As PileModel, ByVal HzeroPix As Integer, ByVal VzeroPix As Integer, ByRef Dscale As GraphDrawing2.GraphSettings, ByVal PlateUnit As ProjectInfoHelper.ProjectInfo2, ByVal PlatePen As Pen, ByRef Output1 As PointF, ByRef Output2 As PointF)
             Dim scale11 As Double = Dscale.XScale
             Dim scaleH As Double = Dscale.YScale
-            Dim pcHorizontal As Double = 0.5 * scaleH * Pitch * PlateUnit.Span * Math.Cos(oGraph.Angle * PI / 180) + 0.5 * scale11 * Depth * PlateUnit.Span * Math.Sin(oGraph.Angle * PI / 180)
-            Dim pcVertical As Double = 0.5 * scaleH * Pitch * PlateUnit.Span * Math.Sin(oGraph.Angle * PI / 180) + 0.5 * scale11 * Depth * PlateUnit.Span * Math.Cos(oGraph.Angle * PI / 180)
+            Dim pcHorizontal As Double = 0.5 * scaleH * Pitch * PlateUnit.Span * Math.Cos(oGraph.Angle * Math.PI / 180) + 0.5 * scale11 * Depth * PlateUnit.Span * Math.Sin(oGraph.Angle * Math.PI / 180)
+            Dim pcVertical As Double = 0.5 * scaleH * Pitch * PlateUnit.Span * Math.Sin(oGraph.Angle * Math.PI / 180) + 0.5 * scale11 * Depth * PlateUnit.Span * Math.Cos(oGraph.Angle * Math.PI / 180)
             Dim lineWidth As Double = Math.Max(2, scale11 * Thickness * PlateUnit.Span)
             Dim center_x As Integer = HzeroPix + (PositionX - PlateUnit.Left) * scale11
             Dim center_y As Integer = VzeroPix + (PlateUnit.Top - TopElevation) * scaleH

@@ -125,7 +125,7 @@ Friend Class ConcreteRecSec
                 Em = PositionedBeams(i - 1).BM.E
                 Ixx = PositionedBeams(i - 1).BM.Ixx
                 Iyy = PositionedBeams(i - 1).BM.Iyy
-                Teta = PositionedBeams(i - 1).BM.Rotation / 360 * Pi * 2
+                Teta = PositionedBeams(i - 1).BM.Rotation / 360 * Math.PI * 2
                 A = PositionedBeams(i - 1).BM.A
                 ' Each beam is converted to concrete by the modular ratio Em/Ec. Its own inertia
                 ' is rotated by Teta, and A*y^2 shifts it to the section axis. For example, Em/Ec
@@ -152,7 +152,7 @@ Friend Class ConcreteRecSec
                 Iyy = PositionedBeams(i - 1).BM.Iyy
                 ' The extra quarter turn gives the other principal axis, so at Rotation 0 the
                 ' bracket yields Iyy instead of Ixx.
-                Teta = Pi / 2 + PositionedBeams(i - 1).BM.Rotation / 360 * Pi * 2
+                Teta = Math.PI / 2 + PositionedBeams(i - 1).BM.Rotation / 360 * Math.PI * 2
                 A = PositionedBeams(i - 1).BM.A
 
                 Ieq += Em / Ec * ((Ixx + Iyy) / 2 + (Ixx - Iyy) / 2 * Math.Cos(2 * Teta) + A * PositionedBeams(i - 1).y ^ 2)
@@ -687,8 +687,8 @@ Friend Class ConcreteRecSec
         SectionConcreteSectionYY.SetFcFy(Concrete, RebarSteel)
         SectionConcreteSectionYY.Pass_Fcd_Fyd(ConcreteCodes(ConcCodeIndex))
         DetailedSectionYY = New ConcreteDetailedSection
-        DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, Pi / 2, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
-        DetailedSectionYY.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), Phi, Project3D.GeneralInfo, False, True, Pi / 2)
+        DetailedSectionYY.SetFromConcreteSection(SectionConcreteSectionYY, Math.PI / 2, True, True, True, 0, True, 2, Concrete, RebarSteel, Project3D.GeneralInfo)
+        DetailedSectionYY.GenerateEnvelope(RebarSteel, Concrete, SectionConcreteSectionYY, ConcreteCodes(ConcCodeIndex), Phi, Project3D.GeneralInfo, False, True, Math.PI / 2)
         'end
     End Sub
     Function GetChecks(Myl, Fstr1)
@@ -859,16 +859,16 @@ Friend Class ConcreteRecSec
             For i = 1 To 4
                 ' Grey shading varies per corner. At i = 1 it is 0.663 + 0.23*sin(pi/4) = 0.826,
                 ' and at i = 4 it is 0.663.
-                sectionCols((3 * i) - 3) = 169 / 255 + Math.Sin(i * Pi / 4) * 0.23
-                sectionCols((3 * i) - 2) = 169 / 255 + Math.Sin(i * Pi / 4) * 0.23
-                sectionCols((3 * i) - 1) = 169 / 255 + Math.Sin(i * Pi / 4) * 0.23
+                sectionCols((3 * i) - 3) = 169 / 255 + Math.Sin(i * Math.PI / 4) * 0.23
+                sectionCols((3 * i) - 2) = 169 / 255 + Math.Sin(i * Math.PI / 4) * 0.23
+                sectionCols((3 * i) - 1) = 169 / 255 + Math.Sin(i * Math.PI / 4) * 0.23
 
             Next
 
         Else
             For i = 1 To 4
                 ' Non-zero colour gives a red face whose shade varies slightly per corner.
-                sectionCols((3 * i) - 3) = 0.7 - Math.Cos(i * 2 * Pi / 33) * 0.05
+                sectionCols((3 * i) - 3) = 0.7 - Math.Cos(i * 2 * Math.PI / 33) * 0.05
                 sectionCols((3 * i) - 2) = 0
                 sectionCols((3 * i) - 1) = 0
             Next

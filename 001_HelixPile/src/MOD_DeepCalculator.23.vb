@@ -71,7 +71,7 @@ Partial Module MOD_DeepCalculator
                 If F.THETA <> 0 Then
                     ' Only the footing's own angle, converted from degrees, turns the outline
                     ' here; THETArad is not added in this branch.
-                    AngleRAD = F.THETA * PI / 180
+                    AngleRAD = F.THETA * Math.PI / 180
                     Rotate_CoordinatesMult(X1, Y1, F.X, F.Y, AngleRAD) 'rotates coordinates to account for rotation.
                 End If
                 'now find open points at current X.
@@ -96,8 +96,8 @@ Partial Module MOD_DeepCalculator
                         MyY = F.Y - F.By / 2 + DeltaY * iy + 0.5 * DeltaY
                         ' The footing angle in degrees and THETArad in radians are summed before
                         ' rotating about the footing centre. A zero total skips the call.
-                        If F.THETA * PI / 180 + THETArad <> 0 Then  ' rotation needs to be in radians 
-                            Rotate_Coordinates(MyX, MyY, F.X, F.Y, F.THETA * PI / 180 + THETArad) 'rotates coordinates to account for rotation.
+                        If F.THETA * Math.PI / 180 + THETArad <> 0 Then  ' rotation needs to be in radians 
+                            Rotate_Coordinates(MyX, MyY, F.X, F.Y, F.THETA * Math.PI / 180 + THETArad) 'rotates coordinates to account for rotation.
                         End If
                         If F.IsSurface = True Then
                             r = r + Point_Load_Boussinesq_Sz_3D(MyP, MyX, MyY, F.z, X, Y, Z, v, THETArad) 'the vertical stress is calculated.
@@ -157,7 +157,7 @@ Partial Module MOD_DeepCalculator
                 rho = r / H
                 ' In VB, 5 / 2 is floating-point division, so the exponent is 2.5. For example, Py
                 ' = 100, H = 10, chi = rho = 0.5 and psi = 0 give 0.4775 * 0.125 / 0.1768 ≈ 0.338.
-                r = 3 * Py / (2 * PI * H ^ 2) * (chi ^ 2 * rho / (chi ^ 2 + rho ^ 2 + psi ^ 2) ^ (5 / 2))
+                r = 3 * Py / (2 * Math.PI * H ^ 2) * (chi ^ 2 * rho / (chi ^ 2 + rho ^ 2 + psi ^ 2) ^ (5 / 2))
             End If
             Point_Load_Sx_3D_DB33 = r
         End Function
@@ -237,7 +237,7 @@ Partial Module MOD_DeepCalculator
             Dim Sm1 As Double
             Dim Sm2 As Double
             Dim ErrText As String
-            Dim WallAngle As Double = DS.AngleFromY * PI / 180
+            Dim WallAngle As Double = DS.AngleFromY * Math.PI / 180
             Dim SupressMindlinWarning As Boolean
             ' The stage is clamped to the last entry of IsActive, so later stages reuse the
             ' footing's last AverageLoad and P values.
@@ -354,8 +354,8 @@ Partial Module MOD_DeepCalculator
                 For y = 0 To ny
                     ' Points run from -S/2 to +S/2 about the wall point, at 90° to the wall angle.
                     ' For WallAngle = 0 only Y varies.
-                    YY(y) = WallDepthAtPileLocationY + (-MyS / 2 + dY * y) * Math.Sin(WallAngle + 90 * PI / 180)
-                    XX(y) = posH + (-MyS / 2 + dY * y) * Math.Cos(WallAngle + 90 * PI / 180)
+                    YY(y) = WallDepthAtPileLocationY + (-MyS / 2 + dY * y) * Math.Sin(WallAngle + 90 * Math.PI / 180)
+                    XX(y) = posH + (-MyS / 2 + dY * y) * Math.Cos(WallAngle + 90 * Math.PI / 180)
                 Next
 
 

@@ -590,7 +590,7 @@ Continuation2:
 
         If FRisRAD = False Then
             'make all angles radians
-            FR = FR * PI / 180
+            FR = FR * Math.PI / 180
         Else
             'already radians
         End If
@@ -619,8 +619,8 @@ Continuation2:
         Else
             echo &= "*Layer treated as impervious. "
         End If
-        echo &= "Ka Mononobe-Okabe: Friction = " & CStr(Math.Round(FR * 180 / PI, 5)) & "deg, "
-        echo &= " Alpha surface: " & CStr(Math.Round(AlphaSurface * 180 / PI, 5)) & "deg, "
+        echo &= "Ka Mononobe-Okabe: Friction = " & CStr(Math.Round(FR * 180 / Math.PI, 5)) & "deg, "
+        echo &= " Alpha surface: " & CStr(Math.Round(AlphaSurface * 180 / Math.PI, 5)) & "deg, "
 
         echo &= " Ax= " & CStr(Math.Round(ax, 5)) & "g, Az= " & CStr(Math.Round(ay, 5)) & " g. "
         If IsSubmerged Then

@@ -4,7 +4,7 @@ Public Class SeatTypeAbutment
     Public id As Integer
     Public position As pointLornetia
     Public AbutmentToDeckConnection As AbutmentDeckConnection
-    Public dir As Double = pi / 3 * 3
+    Public dir As Double = Math.PI / 3 * 3
     Public ModelReductionCompleted As Boolean = 0
     Public Nodebase As New NodeLORNETIA(0, 0, 0, 0, 0, 0, 0, 0)
     Public NodeWall As New NodeLORNETIA(0, 0, 0, 0, 0, 0, 0, 0)
@@ -55,8 +55,8 @@ Public Class SeatTypeAbutment
     End Sub
     Public Sub New(ID)
         Me.id = ID
-        If ID = 0 Then dir = -pi / 3
-        If ID = 1 Then dir = pi / 3 * 3
+        If ID = 0 Then dir = -Math.PI / 3
+        If ID = 1 Then dir = Math.PI / 3 * 3
 
     End Sub
     Public Sub modifyStartingPosition(startingposition As pointLornetia)

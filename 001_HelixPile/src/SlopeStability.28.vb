@@ -4,7 +4,7 @@ Partial Friend Module SlopeStability
     Public Sub PAR_SetKpRankineBase(ByRef UseCoefficientRadio As Boolean, ByRef Stage As StageSettings, ByRef frictionAngle As Double, ByRef kprankine As Double, ByRef kpString As String)
 
         If UseCoefficientRadio = False Then
-            kprankine = (1 + Math.Sin(frictionAngle * pi / 180)) / (1 - Math.Sin(frictionAngle * pi / 180))
+            kprankine = (1 + Math.Sin(frictionAngle * Math.PI / 180)) / (1 - Math.Sin(frictionAngle * Math.PI / 180))
             kpString = GetKpString("Kp = ", frictionAngle, 0, 0, 0, 0, True)
         Else
             Select Case Stage.CoeffType
@@ -66,9 +66,9 @@ Partial Friend Module SlopeStability
 
         YsurfaceStart = Y_Surface(MaxIndex, X0, Stage, Wall, Project, False)
         If reverse Then
-            InvSinga = Math.Tan(Angle * pi / 180 + pi / 4)
+            InvSinga = Math.Tan(Angle * Math.PI / 180 + Math.PI / 4)
         Else
-            InvSinga = Math.Tan(pi / 4 - Angle * pi / 180)
+            InvSinga = Math.Tan(Math.PI / 4 - Angle * Math.PI / 180)
         End If
 
         'Determino geometria di superficie partendo dal nodo attivo della mesh
@@ -126,7 +126,7 @@ Partial Friend Module SlopeStability
                 Next
             End If
             DistanzaSpalla = AvTotale / Lcum
-            AvergeAngle = Math.Atan((Yint - xLoop) / Math.Abs(X0 - Xint)) * 180 / pi
+            AvergeAngle = Math.Atan((Yint - xLoop) / Math.Abs(X0 - Xint)) * 180 / Math.PI
         Else
             Xint = X0
             Yint = YsurfaceStart

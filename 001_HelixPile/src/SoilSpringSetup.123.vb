@@ -81,7 +81,7 @@ Partial Module SoilSpringSetup
                                 ' The partial factor is applied to tan(phi), not to the angle. For
                                 ' example, 30 degrees with F_Fr = 1.25 gives tan 0.5774 / 1.25 =
                                 ' 0.4619, so the angle becomes 24.8 degrees, or 0.433 rad.
-                                tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FrictionAngle * PI / N180) / tmpF_Phi)
+                                tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FrictionAngle * Math.PI / N180) / tmpF_Phi)
                             ElseIf Soils_4Fem(BoringData.Layers(iLayer).a).UseInVariation And Combination_4FEM(LCase).UseMultipleCodes Then
 
                                 ' This uses the first case of the project's own factor set instead
@@ -89,11 +89,11 @@ Partial Module SoilSpringSetup
                                 tmpS_Cs_Ph = Soils_XsptData.Cases(N1).F_Su
                                 tmpF_Cohesion = Soils_XsptData.Cases(N1).F_C
                                 tmpF_Phi = Soils_XsptData.Cases(N1).F_Fr
-                                tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FrictionAngle * PI / N180) / tmpF_Phi)
+                                tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FrictionAngle * Math.PI / N180) / tmpF_Phi)
                             Else
                                 ' Unfactored path: degrees are converted to radians and cohesion
                                 ' is multiplied by w.
-                                tmpDradianAngles = Soils_4Fem(BoringData.Layers(iLayer).a).FrictionAngle * PI / N180
+                                tmpDradianAngles = Soils_4Fem(BoringData.Layers(iLayer).a).FrictionAngle * Math.PI / N180
                                 tmpG_sg_qe = Soils_4Fem(BoringData.Layers(iLayer).a).Cohesion / S_pi
                             End If
 
@@ -127,7 +127,7 @@ Partial Module SoilSpringSetup
                                         ' The angle comes from FRu and is reduced by F_Su, not
                                         ' F_Fr. Cohesion also comes from Su, so both strength
                                         ' terms are set together.
-                                        tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FRu * PI / N180) / tmpS_Cs_Ph)
+                                        tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FRu * Math.PI / N180) / tmpS_Cs_Ph)
                                         tmpG_sg_qe = Soils_4Fem(BoringData.Layers(iLayer).a).UndrainedShearStrength / (tmpS_Cs_Ph * S_pi)
                                     Case Else
                                 End Select
@@ -261,14 +261,14 @@ Partial Module SoilSpringSetup
                             tmpS_Cs_Ph = SoilCodeDefaults.Columns(Combination_4FEM(LCase).SoilCode_Index).Cases(Combination_4FEM(LCase).SoilCode_Case).F_Su
                             tmpF_Cohesion = SoilCodeDefaults.Columns(Combination_4FEM(LCase).SoilCode_Index).Cases(Combination_4FEM(LCase).SoilCode_Case).F_C
                             tmpF_Phi = SoilCodeDefaults.Columns(Combination_4FEM(LCase).SoilCode_Index).Cases(Combination_4FEM(LCase).SoilCode_Case).F_Fr
-                            tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FrictionAngle * PI / N180) / tmpF_Phi)
+                            tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FrictionAngle * Math.PI / N180) / tmpF_Phi)
                         ElseIf Soils_4Fem(BoringData.Layers(iLayer).a).UseInVariation And Combination_4FEM(LCase).UseMultipleCodes Then
                             tmpS_Cs_Ph = Soils_XsptData.Cases(N1).F_Su
                             tmpF_Cohesion = Soils_XsptData.Cases(N1).F_C
                             tmpF_Phi = Soils_XsptData.Cases(N1).F_Fr
-                            tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FrictionAngle * PI / N180) / tmpF_Phi)
+                            tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FrictionAngle * Math.PI / N180) / tmpF_Phi)
                         Else
-                            tmpDradianAngles = Soils_4Fem(BoringData.Layers(iLayer).a).FrictionAngle * PI / N180
+                            tmpDradianAngles = Soils_4Fem(BoringData.Layers(iLayer).a).FrictionAngle * Math.PI / N180
                             tmpG_sg_qe = Soils_4Fem(BoringData.Layers(iLayer).a).Cohesion / S_pi
                         End If
 
@@ -289,7 +289,7 @@ Partial Module SoilSpringSetup
                                         F_UsDraindedParameters_LU = CBool(N0 = 1)
                                     End If
                                 Case N3
-                                    tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FRu * PI / N180) / tmpS_Cs_Ph)
+                                    tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FRu * Math.PI / N180) / tmpS_Cs_Ph)
                                     tmpG_sg_qe = Soils_4Fem(BoringData.Layers(iLayer).a).UndrainedShearStrength / (tmpS_Cs_Ph * S_pi)
                                 Case Else
                             End Select
@@ -368,14 +368,14 @@ Partial Module SoilSpringSetup
                             tmpS_Cs_Ph = SoilCodeDefaults.Columns(Combination_4FEM(LCase).SoilCode_Index).Cases(Combination_4FEM(LCase).SoilCode_Case).F_Su
                             tmpF_Cohesion = SoilCodeDefaults.Columns(Combination_4FEM(LCase).SoilCode_Index).Cases(Combination_4FEM(LCase).SoilCode_Case).F_C
                             tmpF_Phi = SoilCodeDefaults.Columns(Combination_4FEM(LCase).SoilCode_Index).Cases(Combination_4FEM(LCase).SoilCode_Case).F_Fr
-                            tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FrictionAngle * PI / N180) / tmpF_Phi)
+                            tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FrictionAngle * Math.PI / N180) / tmpF_Phi)
                         ElseIf Soils_4Fem(BoringData.Layers(iLayer).a).UseInVariation And Combination_4FEM(LCase).UseMultipleCodes Then
                             tmpS_Cs_Ph = Soils_XsptData.Cases(N1).F_Su
                             tmpF_Cohesion = Soils_XsptData.Cases(N1).F_C
                             tmpF_Phi = Soils_XsptData.Cases(N1).F_Fr
-                            tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FrictionAngle * PI / N180) / tmpF_Phi)
+                            tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FrictionAngle * Math.PI / N180) / tmpF_Phi)
                         Else
-                            tmpDradianAngles = Soils_4Fem(BoringData.Layers(iLayer).a).FrictionAngle * PI / N180
+                            tmpDradianAngles = Soils_4Fem(BoringData.Layers(iLayer).a).FrictionAngle * Math.PI / N180
                             tmpG_sg_qe = Soils_4Fem(BoringData.Layers(iLayer).a).Cohesion / S_pi
                         End If
 
@@ -397,7 +397,7 @@ Partial Module SoilSpringSetup
                                         F_UsDraindedParameters_RU = CBool(N0 = 1)
                                     End If
                                 Case N3
-                                    tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FRu * PI / N180) / tmpS_Cs_Ph)
+                                    tmpDradianAngles = System.Math.Atan(System.Math.Tan(SoilTypes_FEM(BoringData.Layers(iLayer).a).FRu * Math.PI / N180) / tmpS_Cs_Ph)
                                     tmpG_sg_qe = Soils_4Fem(BoringData.Layers(iLayer).a).UndrainedShearStrength / (tmpS_Cs_Ph * S_pi)
                                 Case Else
                             End Select

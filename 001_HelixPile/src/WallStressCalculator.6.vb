@@ -460,7 +460,7 @@ Partial Module WallStressCalculator
             ang = FindAnglefromX(sws.NodeX(JK), sws.NodeY(JK), sws.NodeX(J), sws.NodeY(J))
             ' sin(ang + pi) equals -sin(ang), so this marks segments whose angle lies within about
             ' 2.6 degrees of 90, since arccos(0.999) is about 0.045 radians.
-            If Math.Sin(ang + pi) <= -0.999 Then
+            If Math.Sin(ang + Math.PI) <= -0.999 Then
                 For J1 = 0 To sws.LineSegments(J).xp.GetUpperBound(0)
                     sws.LineSegments(J).IsAtBot(J1) = True
                 Next J1

@@ -291,7 +291,7 @@ Partial Module MOD_WavePressures
                     End If
                     ' This uses the class field L, not WaveLen. Example: L = 20 and Hmo = 1 give
                     ' 20 / 6.283 * atan(0.357) = 1.09.
-                    Dim Mean_wave_length_Lavg As Double = L / (2 * PI) * System.Math.Atan(Hmo / (0.14 * L))
+                    Dim Mean_wave_length_Lavg As Double = L / (2 * Math.PI) * System.Math.Atan(Hmo / (0.14 * L))
                     If MyXML Is Nothing = False Then
                         MyXML.Add_SimpleEqual("H", "mo", System.Math.Round(Mean_wave_length_Lavg, 3), DS.ProjectInfo.UnitL)
                         MyXML.Add_OneParameterMergeTwoParameterFraction("h", "b", "L", "wave", "/(2" + GREEK_PI + ") + ATAN", "H", "mo", "0.14 L", "wave", System.Math.Round(Mean_wave_length_Lavg, 3), DS.ProjectInfo.UnitL)
@@ -408,8 +408,8 @@ Partial Module MOD_WavePressures
                     ' 30 give 4 PI d / LL = 1.257 and sinh = 1.615, so the factor is 0.6 + 0.5 *
                     ' 0.606 = 0.903 for nonbreaking waves. With Hs = 2 and p = 10, p1_max = 18.06,
                     ' and p2_bot = 18.06 / cosh(0.628) = 15.0.
-                    p1_max = (0.6 + 0.5 * ((4 * PI * d / LL) / (sinh(4 * PI * d / LL))) ^ 2 + alphaStar) * Hs * p 'EQ. 5.4-9 at SWL
-                    p2_bot = p1_max / System.Math.Cosh(2 * PI * d / LL)
+                    p1_max = (0.6 + 0.5 * ((4 * Math.PI * d / LL) / (sinh(4 * Math.PI * d / LL))) ^ 2 + alphaStar) * Hs * p 'EQ. 5.4-9 at SWL
+                    p2_bot = p1_max / System.Math.Cosh(2 * Math.PI * d / LL)
                     pu_base = p2_bot
                     If Not MyXML Is Nothing Then
                         MyXML.Add_SimpleText("Calculate wave pressures ASCE 7-22 Addendum 2:")
