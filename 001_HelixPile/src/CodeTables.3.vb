@@ -1,4 +1,12 @@
 Partial Module CodeTables
+    ' Unit conversion factors of the helical pile tables below (1 in = 1/12 ft, 1 cm = 1/30.48 ft, 1 ksi = 6.894757 MPa).
+    Public Const in2ft As Double = 1 / 12
+    Public Const ft2in As Double = 12
+    Public Const mm2ft As Double = 1 / 304.8
+    Public Const cm2ft2 As Double = 1 / 30.48 ^ 2
+    Public Const cm2ft3 As Double = 1 / 30.48 ^ 3
+    Public Const cm2ft4 As Double = 1 / 30.48 ^ 4
+    Public Const ksi2Mpa As Double = 6.894757
 
     ''' <summary>
     ''' Determines the color for the support stress forces

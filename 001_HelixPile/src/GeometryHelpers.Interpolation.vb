@@ -16,6 +16,10 @@ Partial Module GeometryHelpers
     Public Const GREEK_PSI As String = "ψ"
     Public Const GREEK_omega As String = "ω"
 
+    Public Const DegreestoRadians As Double = Math.PI / 180
+    ' Tolerance for comparisons with zero (the value GeometryHelpers' own tests use).
+    Public Const Epsilon As Double = 0.0000001
+
     Public Sub SwapValues(Of T)(ByRef a As T, ByRef b As T)
         Dim c As T = a
         a = b

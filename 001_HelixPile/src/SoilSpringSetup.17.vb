@@ -23,14 +23,14 @@ Partial Module SoilSpringSetup
                                 msg &= msg2 & "<b>K=</b>" & Math.Round(mat(wl.ActiveSpringsA(i).SoilIndex(stage)).MinK, 3) & vbNewLine
 
                                 eqg.Add_SimpleText("ShMin at El. " & Math.Round(wl.RES.EL(i), 3) & vv.Panel & " in " & mat(wl.ActiveSpringsA(i).SoilIndex(stage)).Name)
-                                eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.ActiveSpringsA(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
+                                eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.ActiveSpringsA(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
                                 eqg.Add_SimpleEqual("K", "min", Math.Round(mat(wl.ActiveSpringsA(i).SoilIndex(stage)).MinK, 3), vv.perM)
-                                eqg.Add_TwoParameterMultiply(Symbols.sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
+                                eqg.Add_TwoParameterMultiply(GREEK_Sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
                                      "²" & vv.perM, tk, vv.Grade, Math.Round(mat(wl.ActiveSpringsA(i).SoilIndex(stage)).MinK, 3), Math.Round(wl.AtRestV(i, stage), 3) & vv.Grade)
                                 If wl.ActiveSpringsA(i).R(stage) = tk Or wl.ActiveSpringsA(i).R(stage) = mat(wl.ActiveSpringsA(i).SoilIndex(stage)).MinSh Then
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsA(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsA(i).R(stage), 3), vv.Grade)
                                 Else
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsA(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsA(i).R(stage), 3), vv.Grade)
                                 End If
                                 nMATidx = wl.ActiveSpringsA(i).SoilIndex(stage)
                             End If
@@ -46,14 +46,14 @@ Partial Module SoilSpringSetup
                                 msg &= msg2 & "<b>K=</b>" & Math.Round(mat(wl.ActiveSpringsA(i).SoilIndex(stage)).MinK, 3) & vbNewLine
                                 nMATidx = wl.ActiveSpringsA(i).SoilIndex(stage)
                                 eqg.Add_SimpleText("ShMin at El. " & Math.Round(wl.RES.EL(i), 3) & vv.Panel & " in " & mat(wl.ActiveSpringsA(i).SoilIndex(stage)).Name)
-                                eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.ActiveSpringsA(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
+                                eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.ActiveSpringsA(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
                                 eqg.Add_SimpleEqual("K", "min", Math.Round(mat(wl.ActiveSpringsA(i).SoilIndex(stage)).MinK, 3), vv.perM)
-                                eqg.Add_TwoParameterMultiply(Symbols.sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
+                                eqg.Add_TwoParameterMultiply(GREEK_Sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
                                      "²" & vv.perM, tk, vv.Grade, Math.Round(mat(wl.ActiveSpringsA(i).SoilIndex(stage)).MinK, 3), Math.Round(wl.AtRestV(i, stage), 3) & vv.Grade)
                                 If wl.ActiveSpringsA(i).R(stage) = tk Or wl.ActiveSpringsA(i).R(stage) = mat(wl.ActiveSpringsA(i).SoilIndex(stage)).MinSh Then
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsA(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsA(i).R(stage), 3), vv.Grade)
                                 Else
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsA(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsA(i).R(stage), 3), vv.Grade)
                                 End If
 
                             End If
@@ -72,14 +72,14 @@ Partial Module SoilSpringSetup
                                 msg &= msg2 & "<b>K=</b>" & Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinK, 3) & vbNewLine
                                 nMATidx = wl.ActiveSpringsB(i).SoilIndex(stage)
                                 eqg.Add_SimpleText("ShMin at El. " & Math.Round(wl.RES.EL(i), 3) & vv.Panel & " in " & mat(wl.ActiveSpringsB(i).SoilIndex(stage)).Name)
-                                eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
+                                eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
                                 eqg.Add_SimpleEqual("K", "min", Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinK, 3), vv.perM)
-                                eqg.Add_TwoParameterMultiply(Symbols.sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
+                                eqg.Add_TwoParameterMultiply(GREEK_Sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
                                      "²" & vv.perM, tk, vv.Grade, Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinK, 3), Math.Round(wl.AtRestV(i, stage), 3) & vv.Grade)
                                 If wl.ActiveSpringsB(i).R(stage) = tk Or wl.ActiveSpringsB(i).R(stage) = mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinSh Then
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsB(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsB(i).R(stage), 3), vv.Grade)
                                 Else
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsB(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsB(i).R(stage), 3), vv.Grade)
                                 End If
                             End If
 
@@ -94,14 +94,14 @@ Partial Module SoilSpringSetup
                                 msg &= msg2 & "<b>K=</b>" & Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinK, 3) & vbNewLine
                                 nMATidx = wl.ActiveSpringsB(i).SoilIndex(stage)
                                 eqg.Add_SimpleText("ShMin at El. " & Math.Round(wl.RES.EL(i), 3) & vv.Panel & " in " & mat(wl.ActiveSpringsB(i).SoilIndex(stage)).Name)
-                                eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
+                                eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
                                 eqg.Add_SimpleEqual("K", "min", Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinK, 3), vv.perM)
-                                eqg.Add_TwoParameterMultiply(Symbols.sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
+                                eqg.Add_TwoParameterMultiply(GREEK_Sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
                                      "²" & vv.perM, tk, vv.Grade, Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinK, 3), Math.Round(wl.AtRestV(i, stage), 3) & vv.Grade)
                                 If wl.ActiveSpringsB(i).R(stage) = tk Or wl.ActiveSpringsB(i).R(stage) = mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinSh Then
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsB(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsB(i).R(stage), 3), vv.Grade)
                                 Else
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsB(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsB(i).R(stage), 3), vv.Grade)
                                 End If
 
                             End If
@@ -121,14 +121,14 @@ Partial Module SoilSpringSetup
                                         msg &= msg2 & "<b>K=</b>" & Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinK, 3) & vbNewLine
                                         nMATidx = wl.ActiveSpringsB(i).SoilIndex(stage)
                                         eqg.Add_SimpleText("ShMin at El. " & Math.Round(wl.RES.EL(i), 3) & vv.Panel & " in " & mat(wl.ActiveSpringsB(i).SoilIndex(stage)).Name)
-                                        eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
+                                        eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
                                         eqg.Add_SimpleEqual("K", "min", Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinK, 3), vv.perM)
-                                        eqg.Add_TwoParameterMultiply(Symbols.sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
+                                        eqg.Add_TwoParameterMultiply(GREEK_Sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
                                      "²" & vv.perM, tk, vv.Grade, Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinK, 3), Math.Round(wl.AtRestV(i, stage), 3) & vv.Grade)
                                         If wl.ActiveSpringsB(i).R(stage) = tk Or wl.ActiveSpringsB(i).R(stage) = mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinSh Then
-                                            eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsB(i).R(stage), 3), vv.Grade)
+                                            eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsB(i).R(stage), 3), vv.Grade)
                                         Else
-                                            eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsB(i).R(stage), 3), vv.Grade)
+                                            eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.ActiveSpringsB(i).R(stage), 3), vv.Grade)
                                         End If
 
                                     End If
@@ -155,14 +155,14 @@ Partial Module SoilSpringSetup
 
                                 nMATidx = wl.PassiveSpringsA(i).SoilIndex(stage)
                                 eqg.Add_SimpleText("ShMin at El. " & Math.Round(wl.RES.EL(i), 3) & vv.Panel & " in " & mat(wl.PassiveSpringsA(i).SoilIndex(stage)).Name)
-                                eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.PassiveSpringsA(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
+                                eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.PassiveSpringsA(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
                                 eqg.Add_SimpleEqual("K", "min", Math.Round(mat(wl.PassiveSpringsA(i).SoilIndex(stage)).MinK, 3), vv.perM)
-                                eqg.Add_TwoParameterMultiply(Symbols.sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
+                                eqg.Add_TwoParameterMultiply(GREEK_Sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
                                      "²" & vv.perM, tk, vv.Grade, Math.Round(mat(wl.PassiveSpringsA(i).SoilIndex(stage)).MinK, 3), Math.Round(wl.ResultsRa(i, stage), 3) & vv.Grade)
                                 If wl.PassiveSpringsA(i).R(stage) = tk Or wl.PassiveSpringsA(i).R(stage) = mat(wl.PassiveSpringsA(i).SoilIndex(stage)).MinSh Then
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsA(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsA(i).R(stage), 3), vv.Grade)
                                 Else
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsA(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsA(i).R(stage), 3), vv.Grade)
                                 End If
 
                             End If
@@ -178,14 +178,14 @@ Partial Module SoilSpringSetup
 
                                 nMATidx = wl.PassiveSpringsA(i).SoilIndex(stage)
                                 eqg.Add_SimpleText("ShMin at El. " & Math.Round(wl.RES.EL(i), 3) & vv.Panel & " in " & mat(wl.PassiveSpringsA(i).SoilIndex(stage)).Name)
-                                eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.PassiveSpringsA(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
+                                eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.PassiveSpringsA(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
                                 eqg.Add_SimpleEqual("K", "min", Math.Round(mat(wl.PassiveSpringsA(i).SoilIndex(stage)).MinK, 3), vv.perM)
-                                eqg.Add_TwoParameterMultiply(Symbols.sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
+                                eqg.Add_TwoParameterMultiply(GREEK_Sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
                                      "²" & vv.perM, tk, vv.Grade, Math.Round(mat(wl.PassiveSpringsA(i).SoilIndex(stage)).MinK, 3), Math.Round(wl.ResultsRa(i, stage), 3) & vv.Grade)
                                 If wl.PassiveSpringsA(i).R(stage) = tk Or wl.PassiveSpringsA(i).R(stage) = mat(wl.PassiveSpringsA(i).SoilIndex(stage)).MinSh Then
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsA(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsA(i).R(stage), 3), vv.Grade)
                                 Else
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsA(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsA(i).R(stage), 3), vv.Grade)
                                 End If
 
                             End If
@@ -206,14 +206,14 @@ Partial Module SoilSpringSetup
 
                                 nMATidx = wl.PassiveSpringsB(i).SoilIndex(stage)
                                 eqg.Add_SimpleText("ShMin at El. " & Math.Round(wl.RES.EL(i), 3) & vv.Panel & " in " & mat(wl.PassiveSpringsB(i).SoilIndex(stage)).Name)
-                                eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
+                                eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
                                 eqg.Add_SimpleEqual("K", "min", Math.Round(mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinK, 3), vv.perM)
-                                eqg.Add_TwoParameterMultiply(Symbols.sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
+                                eqg.Add_TwoParameterMultiply(GREEK_Sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
                                      "²" & vv.perM, tk, vv.Grade, Math.Round(mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinK, 3), Math.Round(wl.ResultsRa(i, stage), 3) & vv.Grade)
                                 If wl.PassiveSpringsB(i).R(stage) = tk Or wl.PassiveSpringsB(i).R(stage) = mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinSh Then
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsB(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsB(i).R(stage), 3), vv.Grade)
                                 Else
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsB(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsB(i).R(stage), 3), vv.Grade)
                                 End If
 
                             End If
@@ -229,14 +229,14 @@ Partial Module SoilSpringSetup
 
                                 nMATidx = wl.PassiveSpringsB(i).SoilIndex(stage)
                                 eqg.Add_SimpleText("ShMin at El. " & Math.Round(wl.RES.EL(i), 3) & vv.Panel & " in " & mat(wl.PassiveSpringsB(i).SoilIndex(stage)).Name)
-                                eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
+                                eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
                                 eqg.Add_SimpleEqual("K", "min", Math.Round(mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinK, 3), vv.perM)
-                                eqg.Add_TwoParameterMultiply(Symbols.sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
+                                eqg.Add_TwoParameterMultiply(GREEK_Sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
                                      "²" & vv.perM, tk, vv.Grade, Math.Round(mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinK, 3), Math.Round(wl.ResultsRa(i, stage), 3) & vv.Grade)
                                 If wl.PassiveSpringsB(i).R(stage) = tk Or wl.PassiveSpringsB(i).R(stage) = mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinSh Then
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsB(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsB(i).R(stage), 3), vv.Grade)
                                 Else
-                                    eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsB(i).R(stage), 3), vv.Grade)
+                                    eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsB(i).R(stage), 3), vv.Grade)
                                 End If
 
                             End If
@@ -258,14 +258,14 @@ Partial Module SoilSpringSetup
 
                                         nMATidx = wl.PassiveSpringsB(i).SoilIndex(stage)
                                         eqg.Add_SimpleText("ShMin at El. " & Math.Round(wl.RES.EL(i), 3) & vv.Panel & " in " & mat(wl.PassiveSpringsB(i).SoilIndex(stage)).Name)
-                                        eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
+                                        eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, "min", Math.Round(mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinSh, 3), vv.Grade)
                                         eqg.Add_SimpleEqual("K", "min", Math.Round(mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinK, 3), vv.perM)
-                                        eqg.Add_TwoParameterMultiply(Symbols.sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
+                                        eqg.Add_TwoParameterMultiply(GREEK_Sigma & "wp" & GeometryHelpers.ConfigTextFour, "Kv", "h", "Kv", GeometryHelpers.ConfigTextFour,
                                      "²" & vv.perM, tk, vv.Grade, Math.Round(mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinK, 3), Math.Round(wl.ResultsRa(i, stage), 3) & vv.Grade)
                                         If wl.PassiveSpringsB(i).R(stage) = tk Or wl.PassiveSpringsB(i).R(stage) = mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinSh Then
-                                            eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsB(i).R(stage), 3), vv.Grade)
+                                            eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsB(i).R(stage), 3), vv.Grade)
                                         Else
-                                            eqg.Add_SimpleEqual(Symbols.sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsB(i).R(stage), 3), vv.Grade)
+                                            eqg.Add_SimpleEqual(GREEK_Sigma & "h" & GeometryHelpers.ConfigTextFour, vvmax, Math.Round(wl.PassiveSpringsB(i).R(stage), 3), vv.Grade)
                                         End If
 
                                     End If
