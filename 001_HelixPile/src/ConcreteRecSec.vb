@@ -266,7 +266,7 @@ Friend Class ConcreteRecSec
                 End If
                 ' The result is the larger of the rectangle perimeter and any outer beam's
                 ' perimeter, not their sum.
-                P = Math.Max(P, InterfaceAdditionalFunctions.steelBeamPerimeter(PositionedBeams(i - 1).BM))
+                P = Math.Max(P, SteelBeamHelpers.steelBeamPerimeter(PositionedBeams(i - 1).BM))
             Next
         End If
         Return P
@@ -329,7 +329,7 @@ Friend Class ConcreteRecSec
         c.hasSteelBeams = Me.hasSteelBeams
         If Me.hasSteelBeams = True Then
             For i = 1 To Me.PositionedBeams.Count
-                c.PositionedBeams.Add(InterfaceAdditionalFunctions.copyPositionedSteelBeam(Me.PositionedBeams(i - 1)))
+                c.PositionedBeams.Add(SteelBeamHelpers.copyPositionedSteelBeam(Me.PositionedBeams(i - 1)))
             Next
         End If
         ' PRS.Copy takes the target as its argument, here the clone's parameters.
@@ -565,7 +565,7 @@ Friend Class ConcreteRecSec
         If Me.hasSteelBeams = True Then
 
             For i = 1 To Me.PositionedBeams.Count
-                SectionConcreteSection.SteelBMS.Add(InterfaceAdditionalFunctions.copyPositionedSteelBeam(Me.PositionedBeams(i - 1)))
+                SectionConcreteSection.SteelBMS.Add(SteelBeamHelpers.copyPositionedSteelBeam(Me.PositionedBeams(i - 1)))
 
             Next
 
@@ -624,7 +624,7 @@ Friend Class ConcreteRecSec
         If hasSteelBeams = True Then
             If concretesection.SteelBMS IsNot Nothing Then
                 For i = 1 To concretesection.SteelBMS.Count
-                    PositionedBeams.Add(InterfaceAdditionalFunctions.copyPositionedSteelBeam(concretesection.SteelBMS(i - 1)))
+                    PositionedBeams.Add(SteelBeamHelpers.copyPositionedSteelBeam(concretesection.SteelBMS(i - 1)))
                 Next
             End If
 

@@ -238,9 +238,9 @@ Module MOD_DesignSection
                 TempHA_Settings.Add(ana_HS)
             Next
 
-            MOD_ScratchWriter.MyScratch.SetDefault()
-            MOD_ScratchWriter.MyScratch.DestinationFile = MOD_ScratchWriter.MyScratch.DestinationFolder & "AnalysisLog.TXT"
-            MOD_ScratchWriter.MyScratch.StartFile()
+            FileUtilities.DefaultLog.SetDefault()
+            FileUtilities.DefaultLog.DestinationFile = FileUtilities.DefaultLog.DestinationFolder & "AnalysisLog.TXT"
+            FileUtilities.DefaultLog.StartFile()
             If Me.DeepFNDanalysisMode = 0 Then
 
                 If Me.ModelType = 1 Then
@@ -284,7 +284,7 @@ Module MOD_DesignSection
 
             End If
 
-            MOD_ScratchWriter.MyScratch.CloseFile()
+            FileUtilities.DefaultLog.CloseFile()
 
             ' This is set before the module checks and the cap or bridge design, so an early
             ' return at the warnings below still leaves the section marked calculated.

@@ -211,7 +211,7 @@ Partial Module MOD_ImportDingo
                                         ' standard rebars through UseUserRebars.
                                         Dim rfl As New ReinforcementLayer
                                         Dim sb1 As New SteelBeam
-                                        InterfaceAdditionalFunctions.CalculateSteelbeamPipe(sb1, 5, 2.5)
+                                        SteelBeamHelpers.CalculateSteelbeamPipe(sb1, 5, 2.5)
                                         sb1.Fy = 550
                                         sb1.E = Steel(0).E
                                         sb1.Name = "Gewi thread bar 50mm"
@@ -404,7 +404,7 @@ Partial Module MOD_ImportDingo
                         baseSec.Name = "CHS" & Math.Round(sectionDia, 1) & "x" & Math.Round(sectionThickness, 1)
                         baseSec.tP = sectionThickness
 
-                        InterfaceAdditionalFunctions.CalculateSteelbeamPipe(baseSec, sectionDia, sectionThickness)
+                        SteelBeamHelpers.CalculateSteelbeamPipe(baseSec, sectionDia, sectionThickness)
 
                         cstp.SteelSecHasConc = False
                         Dim psb As New PositionedSteelBeam

@@ -24,18 +24,18 @@ Partial Module MOD_ImportFHWAdatabase
             Select Case foundation.PileType?.ToUpper()
                 Case "SH"
                     Dim hPileSection = CreateSteelHPileSection(foundation, 2)
-                    If hPileSection IsNot Nothing Then sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(hPileSection))
+                    If hPileSection IsNot Nothing Then sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(hPileSection))
                     pile.MyPile.PileTipPlugCondition = 0
                 Case "SPC", "SPO"
                     Dim pipeSection = CreateSteelPipeSection(foundation, 2)
-                    If pipeSection IsNot Nothing Then sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(pipeSection))
+                    If pipeSection IsNot Nothing Then sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(pipeSection))
                 Case "BC", "MI"
                     Dim drillSection = CreateDrilledShaftSection(foundation, 2, iConc, -1)
-                    If drillSection IsNot Nothing Then sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(drillSection))
+                    If drillSection IsNot Nothing Then sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(drillSection))
                 Case "FC"
                     Dim drillSection = CreateDrilledShaftSection(foundation, 2, iConc, -1)
                     If drillSection IsNot Nothing Then
-                        sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(drillSection))
+                        sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(drillSection))
                         'create a section for grout injection 
                         Dim ratio As Double = 2.75
                         FindMatchForCircularConcreteWithDiameterRatio(drillSection, ratio, sections)
@@ -51,24 +51,24 @@ Partial Module MOD_ImportFHWAdatabase
                         drillSection2.H = drillSection2.H * 2.75
                         drillSection2.H = Math.Round(drillSection2.H, 3)
                         drillSection2.A = drillSection2.ReturnGrossConcreteArea(0)
-                        sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(drillSection2))
+                        sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(drillSection2))
                     End If
                 Case "SP"
                     Dim omegaDiameter As Double = 47
                     ' The match ignores case. A missing designation keeps 47.
                     If foundation.PileDesignation?.ToLower().Contains("omega") Then omegaDiameter = 60 'if Omega pile, set diameter to 60 inches 
                     Dim drillSection = CreateDrilledShaftSection(foundation, 2, iConc, omegaDiameter)
-                    sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(drillSection))
+                    sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(drillSection))
                 'omega pile
                 Case "AC"
                     Dim augerSection = CreateAugerCastSection(foundation, 2, iConc)
-                    If augerSection IsNot Nothing Then sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(augerSection))
+                    If augerSection IsNot Nothing Then sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(augerSection))
                 Case "T"
                     Dim tel = CreateTimberSections(foundation, 2)
                     AddConcreteSectionsToSections(sections, tel)
                 Case "SC"
                     Dim sc = CreateSquareConcreteSection(foundation, 2, iConc)
-                    If sc IsNot Nothing Then sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(sc))
+                    If sc IsNot Nothing Then sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(sc))
                 Case "CMP"
                     Dim cmpSection = CreateSteelPipeSection(foundation, 2)
                     If cmpSection IsNot Nothing Then
@@ -76,28 +76,28 @@ Partial Module MOD_ImportFHWAdatabase
                         ' The fill width is the inner diameter. Example: D 12 and tP 0.25 give
                         ' 11.5.
                         cmpSection.H = cmpSection.SteelBMS(0).BM.D - 2 * cmpSection.SteelBMS(0).BM.tP
-                        sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(cmpSection))
+                        sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(cmpSection))
                     End If
                 Case "M"
                     Dim sec As List(Of ConcreteSection) = CreateMonotubeSections(foundation, 2, iConc)
                     AddConcreteSectionsToSections(sections, sec)
                 Case "OC"
                     Dim octagonSection = CreateOctagonalConcreteSection(foundation, 2, iConc)
-                    If octagonSection IsNot Nothing Then sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(octagonSection))
+                    If octagonSection IsNot Nothing Then sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(octagonSection))
                 Case "CC"
                     Dim cylinderSection = CreateHollowCylinderConcreteSection(foundation, 2, iConc)
-                    If cylinderSection IsNot Nothing Then sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(cylinderSection))
+                    If cylinderSection IsNot Nothing Then sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(cylinderSection))
                 Case "ST"
                     Dim taperSections As List(Of ConcreteSection) = CreateStepTaperPileFromFHWA(foundation)
                     AddConcreteSectionsToSections(sections, taperSections)
                 Case Else
                     Dim defaultSection = CreateDefaultConcreteSection(foundation, 2, iConc)
-                    If defaultSection IsNot Nothing Then sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(defaultSection))
+                    If defaultSection IsNot Nothing Then sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(defaultSection))
             End Select
         Catch ex As Exception
             Console.WriteLine($"Error creating sections for pile {foundation.PileDesignation}: {ex.Message}")
             Dim defaultSection = CreateDefaultConcreteSection(foundation, 2, iConc)
-            If defaultSection IsNot Nothing Then sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(defaultSection))
+            If defaultSection IsNot Nothing Then sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(defaultSection))
         End Try
         Return sections
     End Function
@@ -107,7 +107,7 @@ Partial Module MOD_ImportFHWAdatabase
     Private Sub AddConcreteSectionsToSections(ByRef sections As List(Of Object), ByRef L As List(Of ConcreteSection))
         ' Nothing entries are skipped. A Nothing list throws instead.
         For Each s In L
-            If s IsNot Nothing Then sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(s))
+            If s IsNot Nothing Then sections.Add(SteelBeamHelpers.addConcreteSectiontoNonhelical(s))
         Next
     End Sub
     '''<summary>returns index match for circular section with diamter equal to the parent diamter multiplied by 2.75</summary>

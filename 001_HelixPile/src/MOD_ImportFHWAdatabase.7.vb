@@ -116,7 +116,7 @@ Partial Module MOD_ImportFHWAdatabase
             steelBeam.tP = wallThickness
 
             ' Calculate derived section properties using the InterfaceAdditionalFunctions method
-            InterfaceAdditionalFunctions.CalculateSteelbeamPipe(steelBeam, outerDiameter, wallThickness)
+            SteelBeamHelpers.CalculateSteelbeamPipe(steelBeam, outerDiameter, wallThickness)
 
             ' Set pipe properties
             section.SteelSecHasConc = isConcreteFilled
@@ -698,7 +698,7 @@ Partial Module MOD_ImportFHWAdatabase
             steelBeam.tP = wallThickness
 
             ' Calculate derived section properties for monotube (hollow pipe)
-            InterfaceAdditionalFunctions.CalculateSteelbeamPipe(steelBeam, diameter, wallThickness)
+            SteelBeamHelpers.CalculateSteelbeamPipe(steelBeam, diameter, wallThickness)
 
             ' Create positioned steel beam and add to section
             Dim pbm As New PositionedSteelBeam()

@@ -421,7 +421,7 @@ Partial Module MOD_ImportFHWAdatabase
                 ' Name the steel section
                 mySteel.Name = "CHS" & Math.Round(sectionDiameter, 1) & "x" & Math.Round(sectionThickness, 1)
                 mySteel.tP = sectionThickness
-                InterfaceAdditionalFunctions.CalculateSteelbeamPipe(mySteel, sectionDiameter, sectionThickness)
+                SteelBeamHelpers.CalculateSteelbeamPipe(mySteel, sectionDiameter, sectionThickness)
 
                 ' Configure concrete infill if applicable
                 myConc.SteelSecHasConc = concreteFilled

@@ -101,9 +101,9 @@ Module MOD_Norlund_Method
             ' edge curve's value.
             frictionAngle = Math.Max(Math.Min(frictionAngle, 45), 20)
             L = Math.Max(Math.Min(L, 45), 20)
-            d45 = Polynomial.PolyVal(Pa45, frictionAngle)
-            d30 = Polynomial.PolyVal(Pa30, frictionAngle)
-            d20 = Polynomial.PolyVal(Pa20, frictionAngle)
+            d45 = PolynomialMath.PolyVal(Pa45, frictionAngle)
+            d30 = PolynomialMath.PolyVal(Pa30, frictionAngle)
+            d20 = PolynomialMath.PolyVal(Pa20, frictionAngle)
             ' The three points sit at L/D of 20, 30 and 45, and the spline through them is read at
             ' the clamped L.
             Dim Sc As New Splines(New Double() {20, 30, 45}, New Double() {d20, d30, d45})
@@ -114,20 +114,20 @@ Module MOD_Norlund_Method
             ' Friction angles are clamped to 15..45, so Nq stays constant beyond either end of
             ' that range.
             frictionAngle = Math.Max(Math.Min(frictionAngle, 45), 15)
-            Return (Polynomial.PolyVal(Pnq, frictionAngle))
+            Return (PolynomialMath.PolyVal(Pnq, frictionAngle))
         End Function
         Public Function getCdValues(ByVal frictionAngle As Double, ByRef DtoF As Double, ByRef MyI As MODprojectInfo.ProjectInformation)
             Dim cd1, cd3, cd2, cd4, cd5, cd6, cd7 As Object
             ' The Cd curves are fitted only from 25 to 40 degrees.
             frictionAngle = Math.Max(Math.Min(frictionAngle, 40), 25)
             ' find Polys for CD curves depending on Friction Angle
-            cd1 = Polynomial.PolyVal(Pcd1, frictionAngle)
-            cd2 = Polynomial.PolyVal(Pcd2, frictionAngle)
-            cd3 = Polynomial.PolyVal(Pcd3, frictionAngle)
-            cd4 = Polynomial.PolyVal(Pcd4, frictionAngle)
-            cd5 = Polynomial.PolyVal(Pcd5, frictionAngle)
-            cd6 = Polynomial.PolyVal(Pcd6, frictionAngle)
-            cd7 = Polynomial.PolyVal(Pcd7, frictionAngle)
+            cd1 = PolynomialMath.PolyVal(Pcd1, frictionAngle)
+            cd2 = PolynomialMath.PolyVal(Pcd2, frictionAngle)
+            cd3 = PolynomialMath.PolyVal(Pcd3, frictionAngle)
+            cd4 = PolynomialMath.PolyVal(Pcd4, frictionAngle)
+            cd5 = PolynomialMath.PolyVal(Pcd5, frictionAngle)
+            cd6 = PolynomialMath.PolyVal(Pcd6, frictionAngle)
+            cd7 = PolynomialMath.PolyVal(Pcd7, frictionAngle)
 
             ' DtoF is ByRef, so the clamped value in 0.2..1.4 is written back to the caller's
             ' variable.
@@ -153,21 +153,21 @@ Module MOD_Norlund_Method
             omega = Math.Max(Math.Min(omega, 2), 0)
 
             ' find Polys for Kd curves depending on V and Omega; for friction 25
-            k25v1 = Polynomial.PolyVal(P25V1, omega)
-            k25v2 = Polynomial.PolyVal(P25V2, omega)
-            k25v3 = Polynomial.PolyVal(P25V3, omega)
+            k25v1 = PolynomialMath.PolyVal(P25V1, omega)
+            k25v2 = PolynomialMath.PolyVal(P25V2, omega)
+            k25v3 = PolynomialMath.PolyVal(P25V3, omega)
             Dim S25 As New Splines(New Double() {0.1, 1, 10}, New Double() {k25v1, k25v2, k25v3})
             kc25 = S25.SplineValue(V)
             ' find Polys for Kd curves depending on V and Omega; for friction 30
-            k30v1 = Polynomial.PolyVal(P30V1, omega)
-            k30v2 = Polynomial.PolyVal(P30V2, omega)
-            k30v3 = Polynomial.PolyVal(P30V3, omega)
+            k30v1 = PolynomialMath.PolyVal(P30V1, omega)
+            k30v2 = PolynomialMath.PolyVal(P30V2, omega)
+            k30v3 = PolynomialMath.PolyVal(P30V3, omega)
             Dim S30 As New Splines(New Double() {0.1, 1, 10}, New Double() {k30v1, k30v2, k30v3})
             kc30 = S30.SplineValue(V)
             ' find Polys for Kd curves depending on V and Omega; for friction 35
-            k35v1 = Polynomial.PolyVal(P35V1, omega)
-            k35v2 = Polynomial.PolyVal(P35V2, omega)
-            k35v3 = Polynomial.PolyVal(P35V3, omega)
+            k35v1 = PolynomialMath.PolyVal(P35V1, omega)
+            k35v2 = PolynomialMath.PolyVal(P35V2, omega)
+            k35v3 = PolynomialMath.PolyVal(P35V3, omega)
             Dim S35 As New Splines(New Double() {0.1, 1, 10}, New Double() {k35v1, k35v2, k35v3})
             kc35 = S35.SplineValue(V)
             ' Above omega 1.1 the 35-degree value is fixed at 10.35 for every V, and the spline
@@ -175,9 +175,9 @@ Module MOD_Norlund_Method
             If omega > 1.1 Then kc35 = 10.35
 
             ' find Polys for Kd curves depending on V and Omega; for friction 40
-            k40v1 = Polynomial.PolyVal(P40V1, omega)
-            k40v2 = Polynomial.PolyVal(P40V2, omega)
-            k40v3 = Polynomial.PolyVal(P40V3, omega)
+            k40v1 = PolynomialMath.PolyVal(P40V1, omega)
+            k40v2 = PolynomialMath.PolyVal(P40V2, omega)
+            k40v3 = PolynomialMath.PolyVal(P40V3, omega)
             Dim S40 As New Splines(New Double() {0.1, 1, 10}, New Double() {k40v1, k40v2, k40v3})
             kc40 = S40.SplineValue(V)
             ' Above omega 0.55 the 40-degree value is fixed at 17.55 for every V.

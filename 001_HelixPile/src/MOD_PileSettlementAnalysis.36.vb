@@ -24,7 +24,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' Non-helical piles always read their anchor data from HelicalAnchors(0).
             If SP.IsHelical = False Then i = 0
 
-            MyScratch.WriteMSG("a.Set axial PY springs for lateral analysis.")
+            DefaultLog.WriteMSG("a.Set axial PY springs for lateral analysis.")
             ' Axial springs are set first so the downdrag adjustment below can modify them.
             ' Reversing the two calls would overwrite the adjustment.
             SetPileAxialPYspringsForOpenSees(iST, MyAxLoads, DS, SP, HA, RES, OptExamineFINS)
@@ -38,16 +38,16 @@ Partial Module MOD_PileSettlementAnalysis
             Dim iWater As Integer
             Dim ELwater As Double
 
-            MyScratch.WriteMSG("b. Input general")
+            DefaultLog.WriteMSG("b. Input general")
             With HA
                 PY.inputGeneral(.LateralAssume, LatAnalysisType)
             End With
 
             ELwater = Water_EL(iST, X, DS, iWater)
-            MyScratch.WriteMSG("c. Add water table")
+            DefaultLog.WriteMSG("c. Add water table")
             PY.addWaterTable(ELwater, DS.Water.g)
 
-            MyScratch.WriteMSG("d. Add soil layers")
+            DefaultLog.WriteMSG("d. Add soil layers")
             Dim nS As Integer = B.Nlayers
             For ii As Integer = 1 To nS
                 Dim ELi As Single = B.EL(ii)
@@ -60,31 +60,31 @@ Partial Module MOD_PileSettlementAnalysis
 
             With HA.LateralAssume
                 If .IgnoreGeorgiadisCorrect = False Then
-                    MyScratch.WriteMSG("d2. Add Georgiadis correction")
+                    DefaultLog.WriteMSG("d2. Add Georgiadis correction")
                     ' The Georgiadis correction is referenced to the top elevation of the first
                     ' layer.
                     PY.ImplementGeorgiadisCorrection(B.MyLayers(1).EL)
                 End If
             End With
-            MyScratch.WriteMSG("e. Add pile properties")
+            DefaultLog.WriteMSG("e. Add pile properties")
             PY.addPileProperties(ModMain.HelicalAnchors(i), SP, RES)
-            MyScratch.WriteMSG("f. Add point loads")
+            DefaultLog.WriteMSG("f. Add point loads")
             PY.addPointLoads(MyAxLoads, iST)
             PY.addPointDynamicLoads(MyAxLoads, iST)
             PY.addPrestress(SP.IsPrestressed(iST), SP.Prestress(iST), SP.Lfree)
 
-            MyScratch.WriteMSG("g. Add trapezoidal loads")
+            DefaultLog.WriteMSG("g. Add trapezoidal loads")
             PY.addTrapezoidLoads(MyLoadsTrap, iST)
             If (Not MyDownDragLoads Is Nothing) Then
                 If (Not MyDownDragLoads.myLoads Is Nothing) Then
-                    MyScratch.WriteMSG("g.1 Add downdrag trapezoidal loads")
+                    DefaultLog.WriteMSG("g.1 Add downdrag trapezoidal loads")
                     PY.addTrapezoidLoads(MyDownDragLoads, iST)
                 End If
             End If
 
             If (Not MyWaveTrapLoads Is Nothing) Then
                 If (Not MyWaveTrapLoads.myLoads Is Nothing) Then
-                    MyScratch.WriteMSG("g.2 Add wave trapezoidal loads")
+                    DefaultLog.WriteMSG("g.2 Add wave trapezoidal loads")
                     PY.addTrapezoidLoads(MyWaveTrapLoads, iST)
                 End If
             End If
@@ -102,12 +102,12 @@ Partial Module MOD_PileSettlementAnalysis
             ' Beam-on-springs path. It is also taken for ModelType 1 when DeepFNDanalysisMode is
             ' above zero. Other model types skip both paths and only combine results.
             If DS.ModelType = 0 Or DS.DeepFNDanalysisMode > 0 Then
-                MyScratch.WriteMSG("h. Parse mesh")
+                DefaultLog.WriteMSG("h. Parse mesh")
                 PY.ParseMeshsingle3D(RES.StressPoints(iST), iST, RES.MyTipPlate, RES.MyPlates, OptAddFins)
-                MyScratch.WriteMSG("i. Directory for lateral file: " & ModDIR7)
-                MyScratch.WriteMSG("i. File: " & ModDIR7 & "analysis.tcl")
+                DefaultLog.WriteMSG("i. Directory for lateral file: " & ModDIR7)
+                DefaultLog.WriteMSG("i. File: " & ModDIR7 & "analysis.tcl")
                 PY.ModelTclsingle3D(ModDIR7, "analysis", SP, FS_RES, 0)
-                MyScratch.WriteMSG("j. Directory for reading results: " & ModDIR7)
+                DefaultLog.WriteMSG("j. Directory for reading results: " & ModDIR7)
                 ' Results must be read before the second pass below rewrites the same analysis.tcl
                 ' in the same directory.
                 PY.analysisResultsSingle3D(RES.StressPoints(iST), ModDIR7, RES.LateralPY(iST).PY, 0)
@@ -115,10 +115,10 @@ Partial Module MOD_PileSettlementAnalysis
                 ' AnalysisType 1 runs a second pass in the other lateral direction and stores it
                 ' in LateralPY_YY.
                 If PY.lateralinfo.AnalysisType = 1 Then
-                    MyScratch.WriteMSG("i. Directory for lateral file: " & ModDIR7)
-                    MyScratch.WriteMSG("i. File: " & ModDIR7 & "analysis.tcl")
+                    DefaultLog.WriteMSG("i. Directory for lateral file: " & ModDIR7)
+                    DefaultLog.WriteMSG("i. File: " & ModDIR7 & "analysis.tcl")
                     PY.ModelTclsingle3D(ModDIR7, "analysis", SP, FS_RES, 1)
-                    MyScratch.WriteMSG("j. Directory for reading results: " & ModDIR7)
+                    DefaultLog.WriteMSG("j. Directory for reading results: " & ModDIR7)
                     PY.analysisResultsSingle3D(RES.StressPoints(iST), ModDIR7, RES.LateralPY_YY(iST).PY, 1)
                 End If
 
@@ -157,7 +157,7 @@ Partial Module MOD_PileSettlementAnalysis
             RES.SetCombinedStressPointResults()
 
             If OptRecalcCap = True Then
-                MyScratch.WriteMSG("k. Recalculate structural capacity")
+                DefaultLog.WriteMSG("k. Recalculate structural capacity")
                 CalculateStructuralCapacityWithCodesStressPoints(iST, SP, DS, HelicalAnchors, RES.StressPoints(iST), HA, RES, MyAxLoads, True, OptPassCriticalToRES)
 
             End If

@@ -66,21 +66,21 @@ Partial Module MOD_PileSettlementAnalysis
             Dim flag_PositiveOnly As Boolean = True
             'Get soil capacities
             If HA(0).PerformDepthAnalysis = False Then
-                MOD_ScratchWriter.MyScratch.WriteMSG("1. Analyze axial capacity for helical pile")
+                FileUtilities.DefaultLog.WriteMSG("1. Analyze axial capacity for helical pile")
                 Me.CalculateSupportCapacities(DS, SP, tempSoils, RES.MyXML, RES, MyB, nStages, HA, OptionLimitSVEtoTopOfPile, PRED_AXIAL, PRED_SIDE, P3,
                                               flag_PositiveOnly)
             Else
-                MOD_ScratchWriter.MyScratch.WriteMSG("1. Analyze axial capacity for nonhelical pile")
+                FileUtilities.DefaultLog.WriteMSG("1. Analyze axial capacity for nonhelical pile")
                 Me.CalculateSupportCapacitiesDepthAnalysis(DS, SP, tempSoils, RES.MyXML, RES, MyB, nStages, HA, MyAxLoads, OptionLimitSVEtoTopOfPile, P3,
                                                            MyTrapLoads, flag_PositiveOnly)
             End If
             If SP.IsHelical = True Then
-                MOD_ScratchWriter.MyScratch.WriteMSG("2. Analyze structural capacity for helical pile")
+                FileUtilities.DefaultLog.WriteMSG("2. Analyze structural capacity for helical pile")
                 CalculateStructuralCapAllStages(SP, DS, HelicalAnchors, RES, MyAxLoads, HA)
             End If
-            MOD_ScratchWriter.MyScratch.WriteMSG("3. Calculate axial ratios and pass loads.")
+            FileUtilities.DefaultLog.WriteMSG("3. Calculate axial ratios and pass loads.")
             CalculateRatiosAndPassLoads(MyAxLoads, RES.MyXML, DS, False, SP, RES, HA, MyTrapLoads)
-            MOD_ScratchWriter.MyScratch.WriteMSG("4. Determine critical axial loads and stages.")
+            FileUtilities.DefaultLog.WriteMSG("4. Determine critical axial loads and stages.")
             RES.DetermineCriticalLoadsAndStages()
             Me.IsCalculated = True
             ' The loop includes nStages, so nStages is the last stage index, not a count, and
@@ -88,7 +88,7 @@ Partial Module MOD_PileSettlementAnalysis
             For i = 0 To nStages
                 DS.Stages(i).IsCalculated = True
             Next
-            MOD_ScratchWriter.MyScratch.WriteMSG("5. Perform settlement analysis.")
+            FileUtilities.DefaultLog.WriteMSG("5. Perform settlement analysis.")
             PerformSettlementAnalysis(tempSoils, SP, DS, HA, RES, flag_PositiveOnly)
             SettlementAnalysis_PassCriticalValuesToDS(RES, HA)
 
@@ -97,7 +97,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' Torque is analysed only for helical piles, with a torque factor profile of 0 or more
             ' and torque analysis switched on in the first stage's settings.
             If SP.IsHelical = True AndAlso HA(0).TorqueFactorProfile >= 0 And HA(0).PerformTorqueAnalysis = True Then
-                MOD_ScratchWriter.MyScratch.WriteMSG("5.5 Perform torque analysis for helical pile.")
+                FileUtilities.DefaultLog.WriteMSG("5.5 Perform torque analysis for helical pile.")
                 CalculateInstallationTorqueDepthAnalysis(DS, tempSoils, SP, HA(0), RES, OptionLimitSVEtoTopOfPile, P3, MyTrapLoads)
             End If
 
@@ -160,9 +160,9 @@ Partial Module MOD_PileSettlementAnalysis
                         Mywaveloads = GenerateWaveTrapLoadForLateralAnalysis(RES.StressPoints(MyN), SP, DS, MyN)
                     End If
                     If EnableLateralPileAnalysis = True Then
-                        MOD_ScratchWriter.MyScratch.WriteMSG("6.0: Lateral analysis for stage " & CStr(MyN))
+                        FileUtilities.DefaultLog.WriteMSG("6.0: Lateral analysis for stage " & CStr(MyN))
                         AnalysisType = HA(MyN).LateralAssume.AnalysisType
-                        MOD_ScratchWriter.MyScratch.WriteMSG("6.1: Adjust P-Y reduction factors for lateral pile analysis.")
+                        FileUtilities.DefaultLog.WriteMSG("6.1: Adjust P-Y reduction factors for lateral pile analysis.")
                         ' P-Y factors are adjusted only in analysis mode 1. Otherwise the stage's
                         ' existing multipliers are used as they are.
                         If DS.DeepFNDanalysisMode = 1 Then AdjustPYfactorsForLatAnalysis(Preduction, HA(MyN), MyN, SP.GetLength)
@@ -170,14 +170,14 @@ Partial Module MOD_PileSettlementAnalysis
                         ' given loads and ULStype 0. The given-load run is always the last one for
                         ' the stage.
                         If HA(MyN).LateralAssume.AnalysisType = 1 Then
-                            MOD_ScratchWriter.MyScratch.WriteMSG("6.2 Perform push over lateral pile analysis.")
+                            FileUtilities.DefaultLog.WriteMSG("6.2 Perform push over lateral pile analysis.")
                             ULStype = 1
                             PerformLateralAnalysisOneStage(MyN, ULStype, False, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.S(0).F_RES, DOWNDRAG_LoadCase, selected_yned, False, Mywaveloads, P3, flag_positive_forces)
-                            MOD_ScratchWriter.MyScratch.WriteMSG("6.3 Perform lateral pile analysis with given loads")
+                            FileUtilities.DefaultLog.WriteMSG("6.3 Perform lateral pile analysis with given loads")
                             ULStype = 0
                             PerformLateralAnalysisOneStage(MyN, ULStype, True, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.S(0).F_RES, DOWNDRAG_LoadCase, selected_yned, True, Mywaveloads, P3, flag_positive_forces)
                         Else
-                            MOD_ScratchWriter.MyScratch.WriteMSG("6.3 Perform lateral pile analysis with given loads")
+                            FileUtilities.DefaultLog.WriteMSG("6.3 Perform lateral pile analysis with given loads")
                             ' For other types the analysis type itself is passed as ULStype.
                             PerformLateralAnalysisOneStage(MyN, HA(MyN).LateralAssume.AnalysisType, True, DS, SP, HA(MyN), RES, MyAxLoads, MyTrapLoads, MYCODE.S(0).F_RES, DOWNDRAG_LoadCase, selected_yned, True, Mywaveloads, P3, flag_positive_forces)
                         End If
@@ -288,31 +288,31 @@ Partial Module MOD_PileSettlementAnalysis
 
             'Get soil capacities
             If HA(0).PerformDepthAnalysis = False Then
-                MOD_ScratchWriter.MyScratch.WriteMSG("1. Analyze axial capacity for helical pile")
+                FileUtilities.DefaultLog.WriteMSG("1. Analyze axial capacity for helical pile")
                 Me.CalculateSupportCapacities(DS, SP, tempSoils, RES.MyXML, RES, MyB, nStages, HA, OptionLimitSVEtoTopOfPile, PRED_AXIAL, PRED_SIDE, P3,
                                               flag_PositiveOnly)
             Else
-                MOD_ScratchWriter.MyScratch.WriteMSG("1. Analyze axial capacity for nonhelical pile")
+                FileUtilities.DefaultLog.WriteMSG("1. Analyze axial capacity for nonhelical pile")
                 Me.CalculateSupportCapacitiesDepthAnalysis(DS, SP, tempSoils, RES.MyXML, RES, MyB, nStages, HA, MyAxLoads, OptionLimitSVEtoTopOfPile, P3,
                                                            MyTrapLoads, flag_PositiveOnly)
             End If
             If SP.IsHelical = True Then
-                MOD_ScratchWriter.MyScratch.WriteMSG("2. Analyze structural capacity for helical pile")
+                FileUtilities.DefaultLog.WriteMSG("2. Analyze structural capacity for helical pile")
                 CalculateStructuralCapAllStages(SP, DS, HelicalAnchors, RES, MyAxLoads, HA)
             End If
 
 
-            MOD_ScratchWriter.MyScratch.WriteMSG("3. Calculate axial ratios and pass loads.")
+            FileUtilities.DefaultLog.WriteMSG("3. Calculate axial ratios and pass loads.")
             CalculateRatiosAndPassLoads(MyAxLoads, RES.MyXML, DS, False, SP, RES, HA, MyTrapLoads)
 
-            MOD_ScratchWriter.MyScratch.WriteMSG("4. Determine critical axial loads and stages.")
+            FileUtilities.DefaultLog.WriteMSG("4. Determine critical axial loads and stages.")
             RES.DetermineCriticalLoadsAndStages()
             Me.IsCalculated = True
             For i = 0 To nStages
                 DS.Stages(i).IsCalculated = True
             Next
 
-            MOD_ScratchWriter.MyScratch.WriteMSG("5. Perform settlement analysis.")
+            FileUtilities.DefaultLog.WriteMSG("5. Perform settlement analysis.")
             PerformSettlementAnalysis(tempSoils, SP, DS, HA, RES, flag_PositiveOnly)
 
             SettlementAnalysis_PassCriticalValuesToDS(RES, HA)
@@ -320,7 +320,7 @@ Partial Module MOD_PileSettlementAnalysis
             SetStressRatios_PYresponseList(DS, RES, MyAxLoads)
             RES.TorqueIsCalculated = False
             If SP.IsHelical = True AndAlso HA(0).TorqueFactorProfile >= 0 And HA(0).PerformTorqueAnalysis = True Then
-                MOD_ScratchWriter.MyScratch.WriteMSG("5.5 Perform torque analysis for helical pile.")
+                FileUtilities.DefaultLog.WriteMSG("5.5 Perform torque analysis for helical pile.")
                 CalculateInstallationTorqueDepthAnalysis(DS, tempSoils, SP, HA(0), RES, OptionLimitSVEtoTopOfPile, P3, MyTrapLoads)
             End If
 

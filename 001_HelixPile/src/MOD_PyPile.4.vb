@@ -82,11 +82,11 @@ Partial Module MOD_PyPile
 
         End Sub
         Public Sub GetResultspushover3DfemSingle(tclsavedir As String, ByRef PY() As LateralPilePushOverResult, ByRef pushdir As Integer)
-            MyScratch.WriteMSG("j.1 Read Pushover results: " & tclsavedir & "PushOver.out")
+            DefaultLog.WriteMSG("j.1 Read Pushover results: " & tclsavedir & "PushOver.out")
             WaitFileToOpen(tclsavedir & "PushOverOut.out", 0.1, 1.5)
             WaitIfFileExists(tclsavedir & "PushOverOut.out", 0.1, 1.5)
 
-            MyScratch.WriteMSG("j.1 Read pile stresses: " & tclsavedir & "stressPile.txt")
+            DefaultLog.WriteMSG("j.1 Read pile stresses: " & tclsavedir & "stressPile.txt")
             WaitFileToOpen(tclsavedir & "stressPile" & 1 & ".txt", 0.1, 2.5)
             WaitIfFileExists(tclsavedir & "stressPile" & 1 & ".txt", 0.1, 2.5)
 

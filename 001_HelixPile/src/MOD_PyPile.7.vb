@@ -10,7 +10,7 @@ Partial Module MOD_PyPile
             If lateralinfo.AnalysisType = 0 Then
                 ' STATIC ANALYZIS 
                 ' read displacements
-                MyScratch.WriteMSG("j.1 Read displacements: " + tclSaveDir + "disp.txt")
+                DefaultLog.WriteMSG("j.1 Read displacements: " + tclSaveDir + "disp.txt")
                 ' Every result file passes through both waits before its reader is called; keep
                 ' that pairing for any new file.
                 WaitFileToOpen(tclSaveDir + "disp.txt", 0.1, 1.5)
@@ -18,14 +18,14 @@ Partial Module MOD_PyPile
                 getDisplacements(tclSaveDir, stress, theta)
 
                 ' read stresses in PY
-                MyScratch.WriteMSG("j.1 Read stresses: " + tclSaveDir + "stressPY.txt")
+                DefaultLog.WriteMSG("j.1 Read stresses: " + tclSaveDir + "stressPY.txt")
                 WaitFileToOpen(tclSaveDir + "stressPY.txt", 0.1, 1.5)
                 WaitIfFileExists(tclSaveDir + "stressPY.txt", 0.1, 1.5)
 
                 getPYstress(tclSaveDir, stress, PileNodes)
 
                 ' read stresses in piles
-                MyScratch.WriteMSG("j.1 Read pile stresses: " + tclSaveDir + "stressPile.txt")
+                DefaultLog.WriteMSG("j.1 Read pile stresses: " + tclSaveDir + "stressPile.txt")
                 WaitFileToOpen(tclSaveDir + "stressPile.txt", 0.1, 1.5)
                 WaitIfFileExists(tclSaveDir + "stressPile.txt", 0.1, 1.5)
                 getPileStress(tclSaveDir, stress)
@@ -42,11 +42,11 @@ Partial Module MOD_PyPile
             ElseIf lateralinfo.AnalysisType = 1 Then
                 ' PUSHOVER
                 ' read results from push-over analysis ad update the stressPY
-                MyScratch.WriteMSG("j.1 Read Pushover results: " + tclSaveDir + "PushOver.out")
+                DefaultLog.WriteMSG("j.1 Read Pushover results: " + tclSaveDir + "PushOver.out")
                 WaitFileToOpen(tclSaveDir + "PushOverOut.out", 0.1, 1.5)
                 WaitIfFileExists(tclSaveDir + "PushOverOut.out", 0.1, 1.5)
                 ' read stresses in piles
-                MyScratch.WriteMSG("j.1 Read pile stresses: " + tclSaveDir + "stressPile.txt")
+                DefaultLog.WriteMSG("j.1 Read pile stresses: " + tclSaveDir + "stressPile.txt")
                 ' Only the file numbered PY.Length is waited for. stressPile1 to
                 ' stressPile(PY.Length - 1) must already exist, and all of them are deleted below.
                 WaitFileToOpen(tclSaveDir + "stressPile" + PY.Length.ToString + ".txt", 0.1, 2.5)
@@ -116,12 +116,12 @@ Partial Module MOD_PyPile
             ElseIf lateralinfo.AnalysisType = 1 Then
                 ' PUSHOVER
                 ' read results from push-over analysis ad update the stressPY
-                MyScratch.WriteMSG("j.1 Read Pushover results: " + tclSaveDir + "PushOver.out")
+                DefaultLog.WriteMSG("j.1 Read Pushover results: " + tclSaveDir + "PushOver.out")
                 WaitFileToOpen(tclSaveDir + "PushOverOut.out", 0.1, 1.5)
                 WaitIfFileExists(tclSaveDir + "PushOverOut.out", 0.1, 1.5)
 
                 ' read stresses in piles
-                MyScratch.WriteMSG("j.1 Read pile stresses: " + tclSaveDir + "stressPile.txt")
+                DefaultLog.WriteMSG("j.1 Read pile stresses: " + tclSaveDir + "stressPile.txt")
                 WaitFileToOpen(tclSaveDir + "stressPile" + PY.Length.ToString + ".txt", 0.1, 2.5)
                 WaitIfFileExists(tclSaveDir + "stressPile" + PY.Length.ToString + ".txt", 0.1, 2.5)
                 getPushoverFY(tclSaveDir, PY, pushdir)

@@ -462,7 +462,7 @@ Module MOD_PyPileGroup
             End If
 
             If ispushover Then
-                MyScratch.WriteMSG("j.1 Read Pushover results: " & tclSaveDir & "PushOver.out")
+                DefaultLog.WriteMSG("j.1 Read Pushover results: " & tclSaveDir & "PushOver.out")
                 WaitFileToOpen(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
                 WaitifFileExists(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
                 getPushoverFYpilegroup(tclSaveDir, meshresults, 0)
@@ -634,7 +634,7 @@ Module MOD_PyPileGroup
             End If
 
             If ispushover Then
-                MyScratch.WriteMSG("j.1 Read Pushover results: " & tclSaveDir & "PushOver.out")
+                DefaultLog.WriteMSG("j.1 Read Pushover results: " & tclSaveDir & "PushOver.out")
                 WaitFileToOpen(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
                 WaitifFileExists(tclSaveDir & "PushOverOut.out", 0.1F, 1.5F)
                 getPushoverFYpilegroup(tclSaveDir, meshresults, 0)

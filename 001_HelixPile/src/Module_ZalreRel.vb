@@ -450,7 +450,7 @@ Sub ExamineTemporaryFileDirectory()
     Try
         ' Every folder below is built by plain concatenation, so TemporaryFilesDirectory must end
         ' with a backslash. CreateDirectory also creates missing parent folders.
-        SavePath = MOD_ScratchWriter.GetDeepEXDocumentsFolder() & "\" 'finds documents path ending with backslash \ (for win7)
+        SavePath = FileUtilities.GetDeepEXDocumentsFolder() & "\" 'finds documents path ending with backslash \ (for win7)
         FullpathCommon = SavePath & TemporaryFilesDirectory 'This is the main directory with files which do not contain version
         FullTemporaryFilesDirectory = FullpathCommon 'Save variable
         B_dir = FullpathCommon & B_dir 'full backup directory
@@ -511,10 +511,10 @@ Sub ExamineTemporaryFileDirectory()
         If Not My.Computer.FileSystem.DirectoryExists(S_dir) Then
             My.Computer.FileSystem.CreateDirectory(S_dir)
             ' The scratch writer gets the folder whether it was just created or already existed.
-            MOD_ScratchWriter.MyScratch.DestinationFolder = S_dir
+            FileUtilities.DefaultLog.DestinationFolder = S_dir
             SavePath = SavePath
         Else
-            MOD_ScratchWriter.MyScratch.DestinationFolder = S_dir
+            FileUtilities.DefaultLog.DestinationFolder = S_dir
         End If
 
         'create Lib Directory

@@ -311,7 +311,7 @@ Class SteelVarSec
             ' grout, only the steel counts, and the taper arguments are not used.
             Dim P As Single = PI * D
             If HasConcrete = False Then P = 0
-            P = Math.Max(P, InterfaceAdditionalFunctions.steelBeamPerimeter(steelbeam))
+            P = Math.Max(P, SteelBeamHelpers.steelBeamPerimeter(steelbeam))
             Return P
     End Function
 	''' <summary>

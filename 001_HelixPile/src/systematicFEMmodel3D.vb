@@ -1493,13 +1493,13 @@ Public Class systematicFEMmodel3D
 
     End Sub
     Friend Sub GetResultspushover3DfemSingle(ByVal tclsavedir As String, ByRef PY() As LateralPilePushOverResult, ByRef pushdir As Integer)
-        MyScratch.WriteMSG("j.1 Read Pushover results: " & tclsavedir & "PushOver.out")
+        DefaultLog.WriteMSG("j.1 Read Pushover results: " & tclsavedir & "PushOver.out")
 
         ' Waits until the output file can be opened before reading it.
         ModMain.WaitFileToOpen(tclsavedir & "PushOverOut.out", 0.1, 1.5)
         ModMain.WaitIfFileExists(tclsavedir & "PushOverOut.out", 0.1, 1.5)
 
-        MyScratch.WriteMSG("j.1 Read pile stresses: " & tclsavedir & "stressPile.txt")
+        DefaultLog.WriteMSG("j.1 Read pile stresses: " & tclsavedir & "stressPile.txt")
         ModMain.WaitFileToOpen(tclsavedir & "stressPile" & 1 & ".txt", 0.1, 2.5)
         ModMain.WaitIfFileExists(tclsavedir & "stressPile" & 1 & ".txt", 0.1, 2.5)
 
