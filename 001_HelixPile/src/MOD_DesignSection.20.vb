@@ -239,7 +239,7 @@ Module MOD_DesignSection
             Next
 
             FileUtilities.DefaultLog.SetDefault()
-            FileUtilities.DefaultLog.DestinationFile = FileUtilities.DefaultLog.DestinationFolder & "AnalysisLog.TXT"
+            FileUtilities.DefaultLog.FilePath = FileUtilities.DefaultLog.BasePath & "AnalysisLog.TXT"
             FileUtilities.DefaultLog.StartFile()
             If Me.DeepFNDanalysisMode = 0 Then
 

@@ -511,10 +511,10 @@ Sub ExamineTemporaryFileDirectory()
         If Not My.Computer.FileSystem.DirectoryExists(S_dir) Then
             My.Computer.FileSystem.CreateDirectory(S_dir)
             ' The scratch writer gets the folder whether it was just created or already existed.
-            FileUtilities.DefaultLog.DestinationFolder = S_dir
+            FileUtilities.DefaultLog.BasePath = S_dir
             SavePath = SavePath
         Else
-            FileUtilities.DefaultLog.DestinationFolder = S_dir
+            FileUtilities.DefaultLog.BasePath = S_dir
         End If
 
         'create Lib Directory
