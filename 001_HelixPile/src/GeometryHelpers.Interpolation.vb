@@ -17,6 +17,8 @@ Partial Module GeometryHelpers
     Public Const GREEK_omega As String = "ω"
 
     Public Const DegreestoRadians As Double = Math.PI / 180
+    Public Const twopi As Double = 2 * Math.PI
+    Public Const ftPI_over_2 As Double = Math.PI / 2
     ' Tolerance for comparisons with zero (the value GeometryHelpers' own tests use).
     Public Const Epsilon As Double = 0.0000001
 

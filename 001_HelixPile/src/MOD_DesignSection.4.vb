@@ -16,7 +16,7 @@ Partial Module MOD_DesignSection
             MyY(i) = CDbl(MyS.Pz(i))
         Next
 
-        MODgraphs.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
+        GraphDrawing2.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
     End Sub
     Public Sub DrawFillArea(ByRef g As Graphics, ByRef target As Object, MyS() As ModBorings.Surface, ByRef MyG As MODgraphs.GraphSetting, MyI As MODprojectInfo.ProjectInformation, MyXo As Integer, MyYo As Integer, MyB As MOD_BoringClass.Boring, ByRef DS As DesignSection, ByRef MyFont As Font)
 
@@ -57,7 +57,7 @@ Partial Module MOD_DesignSection
             Next
 
             FillDataSeries(g, target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MOD_3D_Project.Project3D.Soils(MyB.MyLayerIndex(i)).Color)
-            MODgraphs.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
+            GraphDrawing2.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
         Next
 
     End Sub
@@ -633,7 +633,7 @@ Partial Module MOD_DesignSection
             End If
 
 
-            MODgraphs.DrawTableGR(g, True, 0, tmpS.GetUpperBound(1), 0, XoT, ZoT, tmpS, False, "General Code", FontSizeT, TableWidth, MyFontTitle, MyFontCells, UseFillColorB, MyFillColor)
+            GraphDrawing2.DrawTableGR(g, True, 0, tmpS.GetUpperBound(1), 0, XoT, ZoT, tmpS, False, "General Code", FontSizeT, TableWidth, MyFontTitle, MyFontCells, UseFillColorB, MyFillColor)
 
         Catch ex As Exception
         End Try

@@ -47,7 +47,7 @@ Partial Module MOD_DesignSection
 
             ' Rows 0 to GetUpperBound(1) are passed, so every row slot the generator allocated is
             ' drawn, filled or not.
-            ZoT = MODgraphs.DrawTableGR(g, True, 0, S.GetUpperBound(1), 0, XoT, ZoT, S, False, "General Assumptions", FontSizeT, TableWidth, MyFontTitle, MyFontCells, UseFillColorB, MyFillColor)
+            ZoT = GraphDrawing2.DrawTableGR(g, True, 0, S.GetUpperBound(1), 0, XoT, ZoT, S, False, "General Assumptions", FontSizeT, TableWidth, MyFontTitle, MyFontCells, UseFillColorB, MyFillColor)
 
 
         Catch ex As Exception
@@ -81,7 +81,7 @@ Partial Module MOD_DesignSection
             Call MOD_SoilCodes.GenerateUserSoilCodeCaseTableVertical(MyScode, SCODES, IncludeB, True, ShowLivingCodeFS, ShowPermCodeFS, ShowEQcodeFS, ShowServiceFS)
 
             ' The return value is not stored here, unlike the general assumptions table.
-            MODgraphs.DrawTableGR(g, True, 0, MyScode.GetUpperBound(1), 0, XoT, ZoT, MyScode, False, "User Codes", FontSizeT, TableWidth, MyFontTitle, MyFontCells, UseFillColorB, MyFillColor)
+            GraphDrawing2.DrawTableGR(g, True, 0, MyScode.GetUpperBound(1), 0, XoT, ZoT, MyScode, False, "User Codes", FontSizeT, TableWidth, MyFontTitle, MyFontCells, UseFillColorB, MyFillColor)
 
 
         Catch ex As Exception

@@ -319,9 +319,9 @@ Partial Module MOD_DesignSection
                 End If
                 If DoNotDrawOnRightB = False Then
                     ' The X position is the right edge of the plot, less 20, shifted by Xaddition.
-                    MODgraphs.DrawLegendAtXY_Custom(g, Xo, Yo, MyG, MyDS, CInt(Xo + MyG.ScaleX * (MyG.Xmax - MyG.Xmin) - 20 + Xaddition), Yo2, DRB2, False, True, AllignToBottom, MyFont)
+                    GraphDrawing2.DrawLegendAtXY_Custom(g, Xo, Yo, MyG, MyDS, CInt(Xo + MyG.ScaleX * (MyG.Xmax - MyG.Xmin) - 20 + Xaddition), Yo2, DRB2, False, True, AllignToBottom, MyFont)
                 Else
-                    MODgraphs.DrawLegendAtXY_Custom(g, Xo, Yo, MyG, MyDS, Xo + 20, Yo2, DRB2, False, False, AllignToBottom, MyFont)
+                    GraphDrawing2.DrawLegendAtXY_Custom(g, Xo, Yo, MyG, MyDS, Xo + 20, Yo2, DRB2, False, False, AllignToBottom, MyFont)
 
                 End If
 

@@ -260,7 +260,7 @@ Partial Module MOD_Footings
                 ' Each arrow starts at height 1.1 T plus zg and its length is |force| times scaleF
                 ' times Lmax. With T = 1, zg = 0 and Lmax = 2, a force at full scale runs from 1.1
                 ' up to 3.1.
-                graphicObjectsLoads.Add(GraphicsSubroutines.FunDrawArrowbody(xc + xg, yc + yg, T * temp + zg, a, 0, 0, 0.05 * Lmax, Math.Abs(N) * scaleF * Lmax, 0.1 * Lmax, 0.1 * Lmax, Color.IndianRed))
+                graphicObjectsLoads.Add(PlotRenderer.FunDrawArrowbody(xc + xg, yc + yg, T * temp + zg, a, 0, 0, 0.05 * Lmax, Math.Abs(N) * scaleF * Lmax, 0.1 * Lmax, 0.1 * Lmax, Color.IndianRed))
             End If
             If Px <> 0 Then
                 ' Each horizontal label is placed 0.05 Lmax beyond the arrow's length, on the side
@@ -273,7 +273,7 @@ Partial Module MOD_Footings
                     a = -1
                     updateLoadText(xc - Math.Abs(Px) * scaleF * Lmax - 0.05 * Lmax + xg, yc + yg, T * temp + zg, Math.Round(Px, 2))
                 End If
-                graphicObjectsLoads.Add(GraphicsSubroutines.FunDrawArrowbody(xc + xg, yc + yg, T * temp + zg, 0, a * Math.PI / 2, 0, 0.05 * Lmax, Math.Abs(Px) * scaleF * Lmax, 0.1 * Lmax, 0.1 * Lmax, Color.IndianRed))
+                graphicObjectsLoads.Add(PlotRenderer.FunDrawArrowbody(xc + xg, yc + yg, T * temp + zg, 0, a * Math.PI / 2, 0, 0.05 * Lmax, Math.Abs(Px) * scaleF * Lmax, 0.1 * Lmax, 0.1 * Lmax, Color.IndianRed))
             End If
             If Py <> 0 Then
                 If Py > 0 Then
@@ -283,7 +283,7 @@ Partial Module MOD_Footings
                     a = -1
                     updateLoadText(xc + xg, yc - Math.Abs(Py) * scaleF * Lmax - 0.05 * Lmax + yg, T * temp + zg, Math.Round(Py, 2))
                 End If
-                graphicObjectsLoads.Add(GraphicsSubroutines.FunDrawArrowbody(xc + xg, yc + yg, T * temp + zg, a * Math.PI / 2, 0, 0, 0.05 * Lmax, Math.Abs(Py) * scaleF * Lmax, 0.1 * Lmax, 0.1 * Lmax, Color.IndianRed))
+                graphicObjectsLoads.Add(PlotRenderer.FunDrawArrowbody(xc + xg, yc + yg, T * temp + zg, a * Math.PI / 2, 0, 0, 0.05 * Lmax, Math.Abs(Py) * scaleF * Lmax, 0.1 * Lmax, 0.1 * Lmax, Color.IndianRed))
             End If
         End Sub
 

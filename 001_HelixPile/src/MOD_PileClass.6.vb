@@ -213,10 +213,10 @@ Partial Module MOD_PileClass
                 ' Rotates about the pile head (xc, yc, zc). Tilt comes first and turns the point
                 ' by Angle - 90 degrees from vertical. For example, Angle = 80 gives
                 ' -(-10)/360*2*pi = +0.1745 rad.
-                If Not MyPile.Angle = 90 Then GraphicsSubroutines.rotatePoint(X0, Y0, Z0, xc, yc, zc, 0, -(MyPile.Angle - 90) / 360 * 2 * Math.PI, 0)
+                If Not MyPile.Angle = 90 Then PlotRenderer.rotatePoint(X0, Y0, Z0, xc, yc, zc, 0, -(MyPile.Angle - 90) / 360 * 2 * Math.PI, 0)
                 ' The plan rotation runs after the tilt and only when the pile is not vertical,
                 ' because turning a vertical axis about z leaves it unchanged.
-                If Not MyPile.AnglePlan = 0 And Not MyPile.Angle = 90 Then GraphicsSubroutines.rotatePoint(X0, Y0, Z0, xc, yc, zc, 0, 0, MyPile.AnglePlan / 360 * 2 * Math.PI)
+                If Not MyPile.AnglePlan = 0 And Not MyPile.Angle = 90 Then PlotRenderer.rotatePoint(X0, Y0, Z0, xc, yc, zc, 0, 0, MyPile.AnglePlan / 360 * 2 * Math.PI)
 
                 '### get the section
                 Dim S As SectionGraphicsStorage
@@ -244,8 +244,8 @@ Partial Module MOD_PileClass
                     ' The bottom section sits at depth Lf, while the top section sits at depth Li.
                     Z0 = zc - MyPile.Li(i).Lf + MyPile.Z
 
-                    If Not MyPile.Angle = 90 Then GraphicsSubroutines.rotatePoint(X0, Y0, Z0, xc, yc, zc, 0, -(MyPile.Angle - 90) / 360 * 2 * Math.PI, 0)
-                    If Not MyPile.AnglePlan = 0 And Not MyPile.Angle = 90 Then GraphicsSubroutines.rotatePoint(X0, Y0, Z0, xc, yc, zc, 0, 0, MyPile.AnglePlan / 360 * 2 * Math.PI)
+                    If Not MyPile.Angle = 90 Then PlotRenderer.rotatePoint(X0, Y0, Z0, xc, yc, zc, 0, -(MyPile.Angle - 90) / 360 * 2 * Math.PI, 0)
+                    If Not MyPile.AnglePlan = 0 And Not MyPile.Angle = 90 Then PlotRenderer.rotatePoint(X0, Y0, Z0, xc, yc, zc, 0, 0, MyPile.AnglePlan / 360 * 2 * Math.PI)
 
 
                     ' numVertex counts floats at three per vertex, so numVertex / 3 is the vertex

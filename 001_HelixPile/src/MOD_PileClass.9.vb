@@ -47,13 +47,13 @@ Partial Module MOD_PileClass
             ' about the y axis through the head by (Angle-90) degrees in radians; for Angle 60
             ' that is 30 degrees, about 0.5236.
             If Me.MyPile.Angle <> 90 Then
-                Call GraphicsSubroutines.rotatePoint(xc0, yc0, zc0, xc, yc, zc, 0, -(Me.MyPile.Angle - 90) / 360 * 2 * PI, 0)
+                Call PlotRenderer.rotatePoint(xc0, yc0, zc0, xc, yc, zc, 0, -(Me.MyPile.Angle - 90) / 360 * 2 * PI, 0)
             End If
             ' Plan rotation about z comes after the tilt so it swings the already tilted axis. A
             ' vertical pile is skipped because its section centre lies on the z axis through the
             ' head, where this rotation changes nothing.
             If Me.MyPile.AnglePlan <> 0 And Me.MyPile.Angle <> 90 Then
-                Call GraphicsSubroutines.rotatePoint(xc0, yc0, zc0, xc, yc, zc, 0, 0, Me.MyPile.AnglePlan / 360 * 2 * PI)
+                Call PlotRenderer.rotatePoint(xc0, yc0, zc0, xc, yc, zc, 0, 0, Me.MyPile.AnglePlan / 360 * 2 * PI)
             End If
 
 
@@ -92,11 +92,11 @@ Partial Module MOD_PileClass
                 zc0 = zc - Lf
 
                 If Me.MyPile.Angle <> 90 Then
-                    Call GraphicsSubroutines.rotatePoint(xc0, yc0, zc0, xc, yc, zc, 0, -(Me.MyPile.Angle - 90) / 360 * 2 * PI, 0)
+                    Call PlotRenderer.rotatePoint(xc0, yc0, zc0, xc, yc, zc, 0, -(Me.MyPile.Angle - 90) / 360 * 2 * PI, 0)
                 End If
 
                 If Me.MyPile.AnglePlan <> 0 And Me.MyPile.Angle <> 90 Then
-                    Call GraphicsSubroutines.rotatePoint(xc0, yc0, zc0, xc, yc, zc, 0, 0, Me.MyPile.AnglePlan / 360 * 2 * PI)
+                    Call PlotRenderer.rotatePoint(xc0, yc0, zc0, xc, yc, zc, 0, 0, Me.MyPile.AnglePlan / 360 * 2 * PI)
                 End If
 
 

@@ -255,8 +255,8 @@ Partial Module MOD_PileSettlementAnalysis
                         If tP <= 0 Then
                             Kx = 0
                         Else
-                            Dim tA As Double = MOD_Struts.PipeA(dP, tP, 6)
-                            Dim tAo As Double = MOD_Struts.PipeA(H.Dp, H.Tp, 6)
+                            Dim tA As Double = StrutFunctions.PipeA(dP, tP, 6)
+                            Dim tAo As Double = StrutFunctions.PipeA(H.Dp, H.Tp, 6)
                             ' The nominal area is scaled by the corroded-to-nominal pipe ratio, so
                             ' H.A does not need to match PipeA's formula.
                             Kx = H.A * tA / tAo

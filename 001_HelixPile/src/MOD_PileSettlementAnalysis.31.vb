@@ -207,8 +207,8 @@ Partial Module MOD_PileSettlementAnalysis
                     t2 -= (RES.TlossSteel(MyN) / 2)
                     t2 = Math.Max(t2, 0)
                     D2 -= RES.TlossSteel(MyN)
-                    A2 = MOD_Struts.PipeA(D2, t2, 10)
-                    I2 = MOD_Struts.PipeI(D2, t2, 10)
+                    A2 = StrutFunctions.PipeA(D2, t2, 10)
+                    I2 = StrutFunctions.PipeI(D2, t2, 10)
                     ' Replacing a zero-wall diameter with B.D keeps the Sxx division below away
                     ' from a zero or negative diameter.
                     If t2 = 0 Then D2 = B.D 'Για να μην πάρει αρνητικό άπειρο.
@@ -252,13 +252,13 @@ Partial Module MOD_PileSettlementAnalysis
                         Case Else
                             Exit Sub
                     End Select
-                    B.Ixx = MOD_Struts.PipeI(B.D, B.tP, 10)
+                    B.Ixx = StrutFunctions.PipeI(B.D, B.tP, 10)
                     B.Iyy = B.Ixx
                     B.Sxx = B.Ixx / (B.D * 1 / 2)
                     B.Syy = B.Sxx
-                    B.Zxx = MOD_Struts.PipeZ(B.D, B.tP, 10)
+                    B.Zxx = StrutFunctions.PipeZ(B.D, B.tP, 10)
                     B.Zyy = B.Zxx
-                    B.A = MOD_Struts.PipeA(B.D, B.tP, 10)
+                    B.A = StrutFunctions.PipeA(B.D, B.tP, 10)
                 End If
 
             End If
@@ -348,8 +348,8 @@ Partial Module MOD_PileSettlementAnalysis
                     t2 -= (RES.TlossSteel(MyN) / 2)
                     t2 = Math.Max(t2, 0)
                     D2 -= RES.TlossSteel(MyN)
-                    A2 = MOD_Struts.PipeA(D2, t2, 10)
-                    I2 = MOD_Struts.PipeI(D2, t2, 10)
+                    A2 = StrutFunctions.PipeA(D2, t2, 10)
+                    I2 = StrutFunctions.PipeI(D2, t2, 10)
                     If t2 = 0 Then D2 = B.D 'Για να μην πάρει αρνητικό άπειρο.
                 End If
                 If OptConsiderConcrete And t2 > 0 Then
@@ -389,13 +389,13 @@ Partial Module MOD_PileSettlementAnalysis
                         Case Else
                             Exit Sub
                     End Select
-                    B.Ixx = MOD_Struts.PipeI(B.D, B.tP, 10)
+                    B.Ixx = StrutFunctions.PipeI(B.D, B.tP, 10)
                     B.Iyy = B.Ixx
                     B.Sxx = B.Ixx / (B.D * 1 / 2)
                     B.Syy = B.Sxx
-                    B.Zxx = MOD_Struts.PipeZ(B.D, B.tP, 10)
+                    B.Zxx = StrutFunctions.PipeZ(B.D, B.tP, 10)
                     B.Zyy = B.Zxx
-                    B.A = MOD_Struts.PipeA(B.D, B.tP, 10)
+                    B.A = StrutFunctions.PipeA(B.D, B.tP, 10)
                 End If
 
             End If

@@ -94,7 +94,7 @@ Partial Module MOD_PileClass
                     ' Only the displacement is rotated into the pile's inclination, not the
                     ' undeformed position. The angle is converted from degrees to radians: Angle
                     ' 60 gives -30 degrees, about -0.5236 rad.
-                    GraphicsSubroutines.rotatePoint(xd, yd, zd, 0, 0, 0, 0, (MyPile.Angle - 90) / 360.0 * 2.0 * PI, 0)
+                    PlotRenderer.rotatePoint(xd, yd, zd, 0, 0, 0, 0, (MyPile.Angle - 90) / 360.0 * 2.0 * PI, 0)
 
                 End If
 
@@ -142,7 +142,7 @@ Partial Module MOD_PileClass
 
                     If Angle() <> 90 Then
 
-                        GraphicsSubroutines.rotatePoint(xd, yd, zd, 0, 0, 0, 0, (MyPile.Angle - 90) / 360.0 * 2.0 * PI, 0)
+                        PlotRenderer.rotatePoint(xd, yd, zd, 0, 0, 0, 0, (MyPile.Angle - 90) / 360.0 * 2.0 * PI, 0)
 
                     End If
 
@@ -260,7 +260,7 @@ Partial Module MOD_PileClass
 
             ' The inner diameter is D - 2 * th, so th must be below D / 2 for a positive bore. For
             ' example, D 0.2 and th 0.01 give 0.18.
-            Dim Graphicsection As SectionGraphicsStorage = GraphicsSubroutines.DrawSection3DPipe(D, D - 2 * th, color, xc, yc, zc, 0, False, 0, 0, 0, wireoffset, anglepects)
+            Dim Graphicsection As SectionGraphicsStorage = PlotRenderer.DrawSection3DPipe(D, D - 2 * th, color, xc, yc, zc, 0, False, 0, 0, 0, wireoffset, anglepects)
 
 
             sectionGraphicObject.renderingStyle = Graphicsection.renderingstyle
@@ -290,7 +290,7 @@ Partial Module MOD_PileClass
 
                 ' The second end section sits L below the first. Offset 96 / 3 = 32 is where its
                 ' vertices start.
-                Graphicsection = GraphicsSubroutines.DrawSection3DPipe(D, D - 2 * th, color, xc, yc, zc - L, numIndicesPerSegments / 3 + (numIndicesPerSegments / 3 * (i - 1)), True, 0, 0, 0, wireoffset, anglepects)
+                Graphicsection = PlotRenderer.DrawSection3DPipe(D, D - 2 * th, color, xc, yc, zc - L, numIndicesPerSegments / 3 + (numIndicesPerSegments / 3 * (i - 1)), True, 0, 0, 0, wireoffset, anglepects)
 
 
                 For j = 0 To Graphicsection.Sectionvertices.Count - 1
