@@ -415,11 +415,11 @@ Partial Module AlignmentModule
             Dim tlok As Double = ANG - ang2_
 
 
-            While tlok > Math.PI + 50 * rad
+            While tlok > Math.PI + 50 * DegreestoRadians
                 tlok -= twopi
             End While
             Dim tlok2 As Double = ANG - ang3_
-            While tlok2 >= Math.PI + 50 * rad
+            While tlok2 >= Math.PI + 50 * DegreestoRadians
                 tlok2 -= twopi
             End While
 
@@ -445,7 +445,7 @@ Partial Module AlignmentModule
                     Dim ang21 As Double = GeometryHelpers.FindAnglefromX(n4, n2)
 
                     Dim tlok3 As Double = ANG - ang21
-                    While tlok3 >= Math.PI + 51 * rad
+                    While tlok3 >= Math.PI + 51 * DegreestoRadians
                         tlok3 -= twopi
                     End While
                     If Math.Abs(tlok3) < Math.Abs(MaxAngBetweenTunnels) And getifnodescantconnect(n1, n2, n3, n4) Then
@@ -472,7 +472,7 @@ Partial Module AlignmentModule
 
             Dim ang8 As Double = GeometryHelpers.FindAngle_From3Points(n3, n1, n4)
 
-            If ang8 < 12 * rad Then rzu = True
+            If ang8 < 12 * DegreestoRadians Then rzu = True
             Return rzu
 
         End Function

@@ -1,5 +1,5 @@
 ' Element names of a tunnel alignment's XML, written and read by the same class; each value is its name.
-Module CoSETS
+Public Class CoSETS
     Public Const ArcNumber As String = "ArcNumber"
     Public Const ConstructionSections As String = "ConstructionSections"
     Public Const DamageProfileTag As String = "DamageProfileTag"
@@ -26,4 +26,4 @@ Module CoSETS
     Public Const UtilitySectionTag As String = "UtilitySectionTag"
     Public Const VerticalProfiles As String = "VerticalProfiles"
     Public Const YearsInService As String = "YearsInService"
-End Module
+End Class

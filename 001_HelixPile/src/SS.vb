@@ -1,5 +1,5 @@
 ' Element names of the project XML's parts read back from a project file; each value is its name, as the writers write them (e.g. "DeckSections").
-Module SS
+Public Class SS
     Public Const Borings As String = "Borings"
     Public Const Concrete As String = "Concrete"
     Public Const DeckSections As String = "DeckSections"
@@ -26,4 +26,4 @@ Module SS
     Public Const Timber As String = "Timber"
     Public Const TimeHist As String = "TimeHist"
     Public Const TorqueFactors As String = "TorqueFactors"
-End Module
+End Class

@@ -1,5 +1,5 @@
 ' Keys and values of a design section's description JSON; each value is its name.
-Module TurkishText
+Public Class TurkishText
     Public Const AnalysisSoilInput As String = "AnalysisSoilInput"
     Public Const BottomElevation As String = "BottomElevation"
     Public Const ConcreteGeneralInfo As String = "ConcreteGeneralInfo"
@@ -103,4 +103,4 @@ Module TurkishText
     Public Const WallIndex As String = "WallIndex"
     Public Const WallOrder As String = "WallOrder"
     Public Const WallTypeDescription As String = "WallTypeDescription"
-End Module
+End Class

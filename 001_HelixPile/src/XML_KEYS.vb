@@ -1,5 +1,5 @@
 ' Element names of the pile resistance factors' XML; each value is its name.
-Module XML_KEYS
+Public Class XML_KEYS
     Public Const COUNT As String = "COUNT"
     Public Const FACTOR As String = "FACTOR"
     Public Const NAME As String = "NAME"
@@ -10,4 +10,4 @@ Module XML_KEYS
     Public Const TIP As String = "TIP"
     Public Const UP As String = "UP"
     Public Const UPGROUP As String = "UPGROUP"
-End Module
+End Class

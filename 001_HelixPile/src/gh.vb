@@ -1,5 +1,5 @@
 ' Element names of a soil reinforcement's XML (ReinforcementParameters.WriteToXML writes the same names); written from the reader's uses.
-Module gh
+Public Class gh
     Public Const AdhesionF As String = "AdhesionF"
     Public Const Angle As String = "Angle"
     Public Const b_Geo As String = "b_Geo"
@@ -30,4 +30,4 @@ Module gh
     Public Const Z As String = "Z"
     Public Const Z1 As String = "Z1"
     Public Const Z2 As String = "Z2"
-End Module
+End Class

@@ -1,5 +1,5 @@
 ' Element names of a beam's XML, written and read by the same class; each value is its name.
-Module gs_Const
+Public Class gs_Const
     Public Const gcAngle As String = "gcAngle"
     Public Const gcB As String = "gcB"
     Public Const gcBaseType As String = "gcBaseType"
@@ -41,4 +41,4 @@ Module gs_Const
     Public Const gcWallindex As String = "gcWallindex"
     Public Const gcX As String = "gcX"
     Public Const gcZ As String = "gcZ"
-End Module
+End Class

@@ -1,5 +1,5 @@
 ' Keys of the analysis warnings JSON; each value is its name.
-Module sf
+Public Class sf
     Public Class sis
         Public Const A As String = "A"
         Public Const Ag As String = "Ag"
@@ -55,4 +55,4 @@ Module sf
         Public Const ye As String = "ye"
         Public Const Ytot As String = "Ytot"
     End Class
-End Module
+End Class
