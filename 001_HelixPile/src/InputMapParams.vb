@@ -1,0 +1,20 @@
+' Keys of the soil parameter service's project JSON; each value is its name.
+Public Class InputMapParams
+    Public Const pile As String = "pile"
+    Public Const Proj_A_toe As String = "Proj_A_toe"
+    Public Const Proj_Deq As String = "Proj_Deq"
+    Public Const Proj_EA As String = "Proj_EA"
+    Public Const Proj_ground_elevation As String = "Proj_ground_elevation"
+    Public Const Proj_installation_method As String = "Proj_installation_method"
+    Public Const Proj_L As String = "Proj_L"
+    Public Const Proj_L_over_D As String = "Proj_L_over_D"
+    Public Const Proj_P_shaft As String = "Proj_P_shaft"
+    Public Const Proj_Pile_Elevation As String = "Proj_Pile_Elevation"
+    Public Const Proj_tip_plugged As String = "Proj_tip_plugged"
+    Public Const Proj_water_elevation As String = "Proj_water_elevation"
+    Public Const Project_Address As String = "Project_Address"
+    Public Const Project_City As String = "Project_City"
+    Public Const Project_Country As String = "Project_Country"
+    Public Const Project_Name As String = "Project_Name"
+    Public Const Project_State As String = "Project_State"
+End Class
