@@ -1,5 +1,6 @@
 ' Element names of a tunnel alignment's XML, written and read by the same class; each value is its name.
 Public Class CoSETS
+    Public Const [Color] As String = "Color"
     Public Const ArcNumber As String = "ArcNumber"
     Public Const ConstructionSections As String = "ConstructionSections"
     Public Const DamageProfileTag As String = "DamageProfileTag"
