@@ -6,7 +6,7 @@ Imports netDxf
 Imports netDxf.Entities
 Imports HelixPile.MODmaterials
 Imports HelixPile.MODsoils
-Imports HelixPile.MOD_MATH
+Imports HelixPile.GeometryHelpers
 Imports HelixPile.MOD_DesignSection
 Imports HelixPile.MOD_UTILITY
 Imports DeepExCloud

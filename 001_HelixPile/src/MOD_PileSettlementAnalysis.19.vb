@@ -1,6 +1,6 @@
 Option Strict Off
 Option Explicit On
-Imports HelixPile.MOD_Math
+Imports HelixPile.GeometryHelpers
 Partial Module MOD_PileSettlementAnalysis
 
 

@@ -114,7 +114,7 @@ Partial Module MOD_PileSettlementAnalysis
             nIS = PY.P.GetUpperBound(0)
             ' ip is the start of the segment holding MyPpast. A negative result means the pressure
             ' is not on the curve, and the response is left unchanged.
-            ip = mod_math.Find_StartPointInX(PY.P, MyPpast)
+            ip = GeometryHelpers.Find_StartPointInX(PY.P, MyPpast)
             If (ip < 0) Then Exit Sub
             If (ip < nIS) Then
                 ' When the next point sits exactly on MyPpast, ip moves onto it so that point

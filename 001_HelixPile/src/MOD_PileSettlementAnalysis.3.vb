@@ -115,7 +115,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If SP.IsNotRedundant Then
                     If SoilsToUseNeg.S(0).HasAdditionalPHIforNonRedundantPiles Then
                         MyXL.Add_SimpleText("Pile is nonredundant")
-                        MyXL.Add_SimpleEqual(MOD_Math.GREEK_PHI, "non-redundant", Math.Round(SoilsToUseNeg.S(0).PHI_NON_REDUNDANT_PILES, 3), " applied on bearing FS")
+                        MyXL.Add_SimpleEqual(GeometryHelpers.GREEK_PHI, "non-redundant", Math.Round(SoilsToUseNeg.S(0).PHI_NON_REDUNDANT_PILES, 3), " applied on bearing FS")
                         ' Dividing by the factor raises the bearing FS. With
                         ' PHI_NON_REDUNDANT_PILES = 0.8, an FS of 2.0 becomes 2.5. It must happen
                         ' before the tip and stress point calls, which take FS_Bearing.
@@ -167,7 +167,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' set, the wall FS below wins.
                     If DS.Stages(MyN).Use_UserTiebackSTRFS And DS.Stages(MyN).UseWallFS = False Then
                         FS_STR = 1 / DS.Stages(MyN).FS_TiebackSTR
-                        MyXL.Add_SimpleEqual("Safety factor for structural design FS", "STR", Math.Round(FS_STR, 3), " with ultimate codes, based on " & MOD_Math.GREEK_ALPHA & "= " & Math.Round(DS.Stages(MyN).FS_TiebackSTR, 3))
+                        MyXL.Add_SimpleEqual("Safety factor for structural design FS", "STR", Math.Round(FS_STR, 3), " with ultimate codes, based on " & GeometryHelpers.GREEK_ALPHA & "= " & Math.Round(DS.Stages(MyN).FS_TiebackSTR, 3))
                     End If
                     If DS.Stages(MyN).UseWallFS = True Then
                         ' Unlike the tieback factor, FS_STR_Wall is used as given and is not
@@ -177,7 +177,7 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
                     RES.PallSTR(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, p, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), MOD_SteelCodes.SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo,
                                                                         MOD_TimberDesign.TimberCodes(DS.TimberCodeIndex), True, FS_STR)
-                    MyXL.Add_SimpleEqual(MOD_Math.GREEK_ALPHA, "DES.STR", Math.Round(PHI_STR, 3), " design stress factor for structural section.")
+                    MyXL.Add_SimpleEqual(GeometryHelpers.GREEK_ALPHA, "DES.STR", Math.Round(PHI_STR, 3), " design stress factor for structural section.")
                     RES.PallSTRtension(MyN) = AxialCapacityWithPileSTRcode_NH_DES(SP, -1, MOD_Concrete.ConcreteCodes(DS.ConcCodeIndex), MOD_SteelCodes.SteelCodes(DS.SteelCodeIndex), DS.ProjectInfo,
                                                                         MOD_TimberDesign.TimberCodes(DS.TimberCodeIndex), True, FS_STR)
                 End If
@@ -289,7 +289,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If SP.IsNotRedundant Then
                     If SoilsToUseNeg.S(0).HasAdditionalPHIforNonRedundantPiles Then
                         MyXL.Add_SimpleText("Pile is nonredundant")
-                        MyXL.Add_SimpleEqual(MOD_Math.GREEK_PHI, "non-redundant", Math.Round(SoilsToUseNeg.S(0).PHI_NON_REDUNDANT_PILES, 3), " applied on bearing FS")
+                        MyXL.Add_SimpleEqual(GeometryHelpers.GREEK_PHI, "non-redundant", Math.Round(SoilsToUseNeg.S(0).PHI_NON_REDUNDANT_PILES, 3), " applied on bearing FS")
                         FS_Bearing *= (1 / SoilsToUseNeg.S(0).PHI_NON_REDUNDANT_PILES)
                         MyXL.Add_SimpleEqual("FS", "BEARING.RESISTANCE", Math.Round(FS_Bearing, 3), " (geotechnical)")
                     End If

@@ -241,7 +241,7 @@ Partial Module MOD_PileSettlementAnalysis
                         ' Otherwise the loop carries on and re-trims the pile at each later
                         ' qualifying depth, so it ends at the last one. If no depth qualifies, SP
                         ' keeps the last trim from the sweep.
-                        If MOD_Math.Array_FindMin(RES.PallGEOtension) > 0 Then
+                        If GeometryHelpers.Array_FindMin(RES.PallGEOtension) > 0 Then
                             'so pile is always in tension and never fails thus, just expand the piel until satisfied.
                             Return
                         End If
@@ -263,7 +263,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                         CalculateCapacitiesBase(P3, DS1, ModMain.HelicalAnchors, P3.Borings(DS1.BoringIndex), tempSoils, RES.MyXML, SP, RES,
                           nmax, HA, OptionLimitSVEtopOfPile, False, Nothing, Nothing)
-                        If MOD_Math.Array_FindMin(RES.PallGEOtension) > 0 Then
+                        If GeometryHelpers.Array_FindMin(RES.PallGEOtension) > 0 Then
 
                             'so pile is always in tension and never fails thus, just expand the piel until satisfied.
                             Exit For

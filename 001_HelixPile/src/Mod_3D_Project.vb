@@ -249,7 +249,7 @@ Module MOD_3D_Project
             ' This value belongs to MOD_SteelBeams rather than to this project, so it is shared by
             ' the whole program. Saving writes the program-wide value, and loading a project
             ' overwrites it for everything.
-            w.WriteElementString("ReadCanadianSteelMemberDatabase", MOD_SteelBeams.ReadCanadianSteelMemberDatabase)
+            w.WriteElementString("ReadCanadianSteelMemberDatabase", UnitConversions.ReadCanadianSteelMemberDatabase)
 
             ' When MapRef is Nothing no element is written, and ReadToXML then keeps the fresh
             ' default it creates.
@@ -314,7 +314,7 @@ Module MOD_3D_Project
                     Case "ReadCanadianSteelMemberDatabase"
                         ' Loading replaces the program-wide setting of MOD_SteelBeams, as noted in
                         ' WriteToXML.
-                        MOD_SteelBeams.ReadCanadianSteelMemberDatabase = dmjs.InnerText
+                        UnitConversions.ReadCanadianSteelMemberDatabase = dmjs.InnerText
 
                 End Select
 

@@ -589,7 +589,7 @@ Sub GetFirstCountrySettings(ByVal CountryCase As Integer, ByRef OptModifyUnits A
     Dim PC As Boolean = True
     'Take the following actions based on code type:
 
-    MOD_SteelBeams.ReadCanadianSteelMemberDatabase = False
+    UnitConversions.ReadCanadianSteelMemberDatabase = False
 
     'carry modifications
     Select Case CountryCase
@@ -606,7 +606,7 @@ Sub GetFirstCountrySettings(ByVal CountryCase As Integer, ByRef OptModifyUnits A
             'Canada
             SoilCase = 10
             SteelCase = 1
-            MOD_SteelBeams.ReadCanadianSteelMemberDatabase = True
+            UnitConversions.ReadCanadianSteelMemberDatabase = True
 
         Case Is = 2
             SoilCase = 0
