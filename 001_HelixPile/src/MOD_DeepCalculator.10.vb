@@ -68,9 +68,9 @@ Partial Module MOD_DeepCalculator
                             ' off. The ElseIf takes case 0 of UserSoilCode1 whenever
                             ' UseMultipleCodes is on, without looking at SoilCode_Use.
                             If MyST.SoilCode_Use And MySoils(MyB.MyLayers(LayerIndx).LayerIndx).UseInVariation And (MyST.UseMultipleCodes = False) Then
-                                F_Su = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
-                                F_C = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
-                                F_Fr = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                                F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                                F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
+                                F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
                                 ' The factored friction angle is in radians, and F_Fr divides the
                                 ' tangent, not the angle. Example: 30° with F_Fr = 1.25 gives
                                 ' atan(0.5774 / 1.25) = atan(0.4619) ≈ 24.8°, or about 0.433 rad.
@@ -204,9 +204,9 @@ Partial Module MOD_DeepCalculator
                         F_Fr = 1
                         c = MySoils(MyB.MyLayers(LayerIndx).LayerIndx).c / ConvC
                         If MyST.SoilCode_Use And MySoils(MyB.MyLayers(LayerIndx).LayerIndx).UseInVariation And (MyST.UseMultipleCodes = False) Then
-                            F_Su = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
-                            F_C = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
-                            F_Fr = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                            F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                            F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
+                            F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
                             Fr = Math.Atan(Tan(Soils(MyB.MyLayers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
                         ElseIf MySoils(MyB.MyLayers(LayerIndx).LayerIndx).UseInVariation And MyST.UseMultipleCodes Then
 
@@ -288,9 +288,9 @@ Partial Module MOD_DeepCalculator
                         F_Fr = 1
                         c = MySoils(MyB.MyLayers(LayerIndx).LayerIndx).c / ConvC
                         If MyST.SoilCode_Use And MySoils(MyB.MyLayers(LayerIndx).LayerIndx).UseInVariation And (MyST.UseMultipleCodes = False) Then
-                            F_Su = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
-                            F_C = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
-                            F_Fr = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                            F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                            F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
+                            F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
                             Fr = Math.Atan(Tan(Soils(MyB.MyLayers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
                         ElseIf MySoils(MyB.MyLayers(LayerIndx).LayerIndx).UseInVariation And MyST.UseMultipleCodes Then
 
@@ -375,9 +375,9 @@ Partial Module MOD_DeepCalculator
                             F_Fr = 1
                             c = MySoils(MyB.MyLayers(LayerIndx).LayerIndx).c / ConvC
                             If MyST.SoilCode_Use And MySoils(MyB.MyLayers(LayerIndx).LayerIndx).UseInVariation And (MyST.UseMultipleCodes = False) Then
-                                F_Su = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
-                                F_C = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
-                                F_Fr = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                                F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                                F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
+                                F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
                                 Fr = Math.Atan(Tan(Soils(MyB.MyLayers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
                             ElseIf MySoils(MyB.MyLayers(LayerIndx).LayerIndx).UseInVariation And MyST.UseMultipleCodes Then
 
@@ -489,9 +489,9 @@ Partial Module MOD_DeepCalculator
                         F_Fr = 1
                         c = MySoils(MyB.MyLayers(LayerIndx).LayerIndx).c / ConvC
                         If MyST.SoilCode_Use And MySoils(MyB.MyLayers(LayerIndx).LayerIndx).UseInVariation And (MyST.UseMultipleCodes = False) Then
-                            F_Su = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
-                            F_C = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
-                            F_Fr = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                            F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                            F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
+                            F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
                             Fr = Math.Atan(Tan(Soils(MyB.MyLayers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
                         ElseIf MySoils(MyB.MyLayers(LayerIndx).LayerIndx).UseInVariation And MyST.UseMultipleCodes Then
 
@@ -569,9 +569,9 @@ Partial Module MOD_DeepCalculator
                         F_Fr = 1
                         c = MySoils(MyB.MyLayers(LayerIndx).LayerIndx).c / ConvC
                         If MyST.SoilCode_Use And MySoils(MyB.MyLayers(LayerIndx).LayerIndx).UseInVariation And (MyST.UseMultipleCodes = False) Then
-                            F_Su = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
-                            F_C = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
-                            F_Fr = MOD_SoilCodes.SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                            F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                            F_C = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
+                            F_Fr = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
                             Fr = Math.Atan(Tan(Soils(MyB.MyLayers(LayerIndx).LayerIndx).FR * Math.PI / 180) / F_Fr)
                         ElseIf MySoils(MyB.MyLayers(LayerIndx).LayerIndx).UseInVariation And MyST.UseMultipleCodes Then
 

@@ -373,7 +373,7 @@ Partial Module MOD_DeepCalculator
                         ' code from SoilCodes(0), whatever the stage MyN is. The elastic-load
                         ' factor m is not used on this path.
                         StripSurcharges_ApplyFromVerticalStressAndKa(
-                            MyS, MyW, MyST, DS, MyN, DS.Stages(0).STRIP_BETA, LoadFactor, UseHorizontalDistrB, Overwrite_As_Accumulate_RatherThanMax_Stress, SoilCodes(0), UseVerticalKa_AsReduction, MySoils, MyB, OptUseDistributionApproach, P3)
+                            MyS, MyW, MyST, DS, MyN, DS.Stages(0).STRIP_BETA, LoadFactor, UseHorizontalDistrB, Overwrite_As_Accumulate_RatherThanMax_Stress, SoilCodeDefaults.Columns(0), UseVerticalKa_AsReduction, MySoils, MyB, OptUseDistributionApproach, P3)
 
                     ElseIf OptUseDistributionApproach = 6 Then
 
@@ -395,7 +395,7 @@ Partial Module MOD_DeepCalculator
                         ' stresses instead of keeping the maximum. Horizontal distribution is off
                         ' and there is no vertical Ka reduction.
                         StripSurcharges_ApplyFromVerticalStressAndKa(
-                            MyS, MyW, MyST, DS, MyN, DS.Stages(0).STRIP_BETA, LoadFactor, False, -1, SoilCodes(0), False, MySoils, MyB, OptUseDistributionApproach, P3)
+                            MyS, MyW, MyST, DS, MyN, DS.Stages(0).STRIP_BETA, LoadFactor, False, -1, SoilCodeDefaults.Columns(0), False, MySoils, MyB, OptUseDistributionApproach, P3)
 
                     Else
                         '1 strip surcharge for every node - calculates horizontal soil stresses due to strip surcharge

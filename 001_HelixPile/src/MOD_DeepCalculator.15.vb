@@ -47,7 +47,7 @@ Partial Module MOD_DeepCalculator
                 ' same load can add a different amount under each case.
                 For i As Integer = 0 To S.Count - 1
                     'load factors
-                    MOD_SoilCodes.SetSoilCaseLoadFactors(S(i).Type, sc, s_LoadMultiplier, s_RedFactor, False, False)
+                    SoilCodeDefaults.SetSoilCaseLoadFactors(S(i).Type, sc, s_LoadMultiplier, s_RedFactor, False, False)
                     'exclude field surcharges
                     If IncludeFieldSurchargesB OrElse Not (S(i).IsSurface And S(i).IsFieldSurcharge) Then
 

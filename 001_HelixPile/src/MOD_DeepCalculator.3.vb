@@ -188,7 +188,7 @@ Partial Module MOD_DeepCalculator
             ' When the wall top is below the ground surface, row 0 starts from the overburden SVE
             ' returns at the wall top, and the rows below build on it.
             If ScratchW < ySurfaceL Then
-                gg = SVE(MyN, MyW.RES.x, ScratchW, yWaterL, 0, MyST, MyB, True, DS.ProjectInfo.UnitSystem, MySoils, DS, False, UseCustomLineMode, MOD_SoilCodes.SoilCodes(0), False)
+                gg = SVE(MyN, MyW.RES.x, ScratchW, yWaterL, 0, MyST, MyB, True, DS.ProjectInfo.UnitSystem, MySoils, DS, False, UseCustomLineMode, SoilCodeDefaults.Columns(0), False)
                 MyW.SvTL(0, MyN) += gg
             End If
             'The gg relates to the scratch surface (scratch = ysurf or ysurf - eps) and to yw.
@@ -248,7 +248,7 @@ Partial Module MOD_DeepCalculator
             End If
             MyW.SvTR(0, MyN) = 0
             If ScratchW < ySurfaceR Then
-                gg = SVE(MyN, MyW.RES.x + MyW.RES.W, ScratchW, yWaterR, 0, MyST, MyB, True, DS.ProjectInfo.UnitSystem, MySoils, DS, False, UseCustomLineMode, MOD_SoilCodes.SoilCodes(0), False)
+                gg = SVE(MyN, MyW.RES.x + MyW.RES.W, ScratchW, yWaterR, 0, MyST, MyB, True, DS.ProjectInfo.UnitSystem, MySoils, DS, False, UseCustomLineMode, SoilCodeDefaults.Columns(0), False)
                 MyW.SvTR(0, MyN) += gg
             End If
             If MyB.Nlayers = 1 Then

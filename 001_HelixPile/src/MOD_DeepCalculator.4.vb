@@ -64,7 +64,7 @@ Partial Module MOD_DeepCalculator
             ' it receive the overburden, from SVE, between the ground and the wall top.
             If EndCoordinate < YRight Then
                 'boring is deep than check coordinates
-                TotalStressC = SVE(MyN, XRight, EndCoordinate, WRight, 0, MyST, MyB, True, UnitSystem, MySoils, DS, False, UseCustomLineMode, MOD_SoilCodes.SoilCodes(0), False)
+                TotalStressC = SVE(MyN, XRight, EndCoordinate, WRight, 0, MyST, MyB, True, UnitSystem, MySoils, DS, False, UseCustomLineMode, SoilCodeDefaults.Columns(0), False)
                 MyW.SvTR(0, MyN) += TotalStressC
             End If
 

@@ -198,9 +198,9 @@ Partial Module MOD_DeepCalculator
                             ' friction angle from Soils, and the unfactored branch reads it from
                             ' MySoils.
                             If MyST(MyN).SoilCode_Use = True And MySoils(MyB.MyLayers(i).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
-                                FSu = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
-                                Fc = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
-                                Fkp = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
+                                FSu = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
+                                Fc = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
+                                Fkp = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
                                 ' Phi is in radians and is factored on its tangent. For example,
                                 ' 30° with Fkp = 1.25 gives tan = 0.577 / 1.25 = 0.462, so Phi =
                                 ' 24.8°.
@@ -335,9 +335,9 @@ Partial Module MOD_DeepCalculator
                         Fkp = 1
                         CC = MySoils(MyB.MyLayers(i).LayerIndx).c / ConvC
                         If MyST(MyN).SoilCode_Use = True And MySoils(MyB.MyLayers(i).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
-                            FSu = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
-                            Fc = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
-                            Fkp = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
+                            FSu = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
+                            Fc = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
+                            Fkp = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
                             Phi = Math.Atan(Math.Tan(Soils(MyB.MyLayers(i).LayerIndx).FR * Math.PI / 180) / Fkp)
                         ElseIf MySoils(MyB.MyLayers(i).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             FSu = UserSoilCode1.S(0).F_Su
@@ -430,9 +430,9 @@ Partial Module MOD_DeepCalculator
                         Fkp = 1
                         CC = MySoils(MyB.MyLayers(i).LayerIndx).c / ConvC
                         If MyST(MyN).SoilCode_Use = True And MySoils(MyB.MyLayers(i).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
-                            FSu = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
-                            Fc = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
-                            Fkp = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
+                            FSu = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
+                            Fc = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
+                            Fkp = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
                             Phi = Math.Atan(Math.Tan(Soils(MyB.MyLayers(i).LayerIndx).FR * Math.PI / 180) / Fkp)
                         ElseIf MySoils(MyB.MyLayers(i).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             FSu = UserSoilCode1.S(0).F_Su

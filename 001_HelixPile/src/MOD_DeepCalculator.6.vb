@@ -54,9 +54,9 @@ Partial Module MOD_DeepCalculator
                             ' on, the user code's first case is used whether or not SoilCode_Use
                             ' is set.
                             If MyST(MyN).SoilCode_Use = True And MySoils(MyB.MyLayers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
-                                n2 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
-                                n1 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
-                                Fac3 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
+                                n2 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
+                                n1 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
+                                Fac3 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
                                 ' Factored friction angle in radians, atan(tan(FR)/F_Fr). For
                                 ' example, FR = 30 and F_Fr = 1.25 give tan 30 = 0.577, then
                                 ' 0.462, then about 24.8 degrees.
@@ -193,9 +193,9 @@ Partial Module MOD_DeepCalculator
                         ' nothing.
                         strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).c / Fac2
                         If MyST(MyN).SoilCode_Use = True And MySoils(MyB.MyLayers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
-                            n2 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
-                            n1 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
-                            Fac3 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
+                            n2 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
+                            n1 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
+                            Fac3 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
                             strAngle = Math.Atan(Math.Tan(Soils(MyB.MyLayers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
                         ElseIf MySoils(MyB.MyLayers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             n2 = UserSoilCode1.S(0).F_Su
@@ -277,9 +277,9 @@ Partial Module MOD_DeepCalculator
                         Fac3 = 1.0#
                         strLength = MySoils(MyB.MyLayers(KayRI).LayerIndx).c / Fac2
                         If MyST(MyN).SoilCode_Use = True And MySoils(MyB.MyLayers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = False Then
-                            n2 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
-                            n1 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
-                            Fac3 = SoilCodes(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
+                            n2 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Su
+                            n1 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_C
+                            Fac3 = SoilCodeDefaults.Columns(MyST(MyN).SoilCode_Index).S(MyST(MyN).SoilCode_Case).F_Fr
                             strAngle = Math.Atan(Math.Tan(Soils(MyB.MyLayers(KayRI).LayerIndx).FR * Math.PI / 180.0#) / Fac3)
                         ElseIf MySoils(MyB.MyLayers(KayRI).LayerIndx).UseInVariation = True And MyST(MyN).UseMultipleCodes = True Then
                             n2 = UserSoilCode1.S(0).F_Su

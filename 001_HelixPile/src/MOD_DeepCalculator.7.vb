@@ -236,7 +236,7 @@ Partial Module MOD_DeepCalculator
             ' F_Su comes from the stage's single soil code, or from the user code when multiple
             ' codes are used, and is 1 otherwise.
             If (MyST.SoilCode_Use And Not MyST.UseMultipleCodes) Then
-                F_Su = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
             ElseIf MyST.UseMultipleCodes Then
                 F_Su = UserSoilCode1.S(0).F_Su
             Else

@@ -59,12 +59,12 @@ Partial Module MOD_DeepCalculator
                             FRcode = 1
                             c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
                             If MyST.SoilCode_Use = True And MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
-                                SUcode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
-                                Scode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
+                                SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                                Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
                                 ' Friction is reduced on its tangent, not on the angle itself. For
                                 ' example, phi = 30 deg with FRcode = 1.25 gives atan(0.577 /
                                 ' 1.25) = 24.8 deg, stored in radians.
-                                FRcode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                                FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
                                 'do not want to muliply undrained phi or undrained su!!
                                 Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
                             ElseIf MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then
@@ -220,9 +220,9 @@ Partial Module MOD_DeepCalculator
                         FRcode = 1
                         c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
                         If MyST.SoilCode_Use = True And MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
-                            SUcode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
-                            Scode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
-                            FRcode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                            SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                            Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
+                            FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
 
                             'do not want to muliply undrained phi or undrained su!!
                             Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
@@ -322,9 +322,9 @@ Partial Module MOD_DeepCalculator
                         FRcode = 1
                         c = MySoils(MyB.MyLayers(J).LayerIndx).c() / cF
                         If MyST.SoilCode_Use = True And MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = False Then 'subtracted initial conditions here, must add back in
-                            SUcode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
-                            Scode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
-                            FRcode = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
+                            SUcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                            Scode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_C
+                            FRcode = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Fr
                             'do not want to muliply undrained phi or undrained su!!
                             Fr = Atan(Tan(Soils(MyB.MyLayers(J).LayerIndx).FR * PI / 180) / FRcode)
                         ElseIf MySoils(MyB.MyLayers(J).LayerIndx).UseInVariation = True And MyST.UseMultipleCodes = True Then

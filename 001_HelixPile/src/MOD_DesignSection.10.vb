@@ -670,7 +670,7 @@ Partial Module MOD_DesignSection
 
                     End If
                 Else
-                    Draw_SoilCodeTableOnSide(g, SoilCodes(DS.Stages(MyN).SoilCode_Index), DS.Stages(MyN).SoilCode_Case, Arrow_Location.X, LoadY, 100, LoadFontFac, MediumFont, MediumFont, ShowInfoB, BackgroundColor, DS, MyN)
+                    Draw_SoilCodeTableOnSide(g, SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index), DS.Stages(MyN).SoilCode_Case, Arrow_Location.X, LoadY, 100, LoadFontFac, MediumFont, MediumFont, ShowInfoB, BackgroundColor, DS, MyN)
                     ' This moves past the table height, (7 + 7) * 19 + 20 = 286 px, so the next
                     ' side table does not overlap it.
                     LoadY += (LoadFontFac + 7) * 19 + 20
@@ -687,9 +687,9 @@ Partial Module MOD_DesignSection
                     Next
                     ' The table rises 15 px per enabled code; 3 codes start at MyHeight + Zo -
                     ' 145.
-                    Draw_UserDesignCodesG(g, DS.Stages(MyN), UserSoilCodes, 6, MyWidth - 600, MyHeight + Zo - 100 - 15 * CodeCount, 300, MediumFont, MediumFont)
+                    Draw_UserDesignCodesG(g, DS.Stages(MyN), SoilCodeDefaults.ColumnList, 6, MyWidth - 600, MyHeight + Zo - 100 - 15 * CodeCount, 300, MediumFont, MediumFont)
                 Else
-                    Draw_UserSoilCodeTableOnSide(g, DS.Stages(MyN).MultCode, UserSoilCodes, Arrow_Location.X, LoadY, 100, LoadFontFac, MediumFont, MediumFont, ShowInfoB, BackgroundColor, DS)
+                    Draw_UserSoilCodeTableOnSide(g, DS.Stages(MyN).MultCode, SoilCodeDefaults.ColumnList, Arrow_Location.X, LoadY, 100, LoadFontFac, MediumFont, MediumFont, ShowInfoB, BackgroundColor, DS)
                     LoadY += (LoadFontFac + 7) * 19 + 20
                 End If
             End If

@@ -266,7 +266,7 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
                             Call Draw_SoilCode(g, MyN, DS.Stages(MyN), MyG, Xo, PLX, Xo - 60, False, MyFontSmall)
                         End If
                     Else
-                        Call Draw_SoilCodeTableOnSide(g, SoilCodes(DS.Stages(MyN).SoilCode_Index), DS.Stages(MyN).SoilCode_Case, PointStartColumnRatio.X, FIXPOINT, 100, LoadGroup_NrOfLabels, MyFontMedium, MyFontMedium, False, DrawColor, DS, MyN)
+                        Call Draw_SoilCodeTableOnSide(g, SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index), DS.Stages(MyN).SoilCode_Case, PointStartColumnRatio.X, FIXPOINT, 100, LoadGroup_NrOfLabels, MyFontMedium, MyFontMedium, False, DrawColor, DS, MyN)
                         ' Advances past the table at 19 px per row. With 7 labels this is
                         ' (7+7)*19+20 = 286 px.
                         FIXPOINT = FIXPOINT + (LoadGroup_NrOfLabels + 7) * 19 + 20 'so 3 n NEXT graphtext
@@ -284,9 +284,9 @@ ByRef iPile As Integer, ByRef OptShowCapOnlyFailureModeB As Boolean, ByRef Add_D
 
                         ' Each selected code lifts the table 15 px. For example, 3 codes put its
                         ' top at MyHeight+Zo-145.
-                        Draw_UserDesignCodesG(g, DS.Stages(MyN), UserSoilCodes, 6, MyWidth - 600, MyHeight + Zo - 100 - 15 * TotalCodes, 300, MyFontMedium, MyFontMedium)
+                        Draw_UserDesignCodesG(g, DS.Stages(MyN), SoilCodeDefaults.ColumnList, 6, MyWidth - 600, MyHeight + Zo - 100 - 15 * TotalCodes, 300, MyFontMedium, MyFontMedium)
                     Else 'show in side legend
-                        Call Draw_UserSoilCodeTableOnSide(g, DS.Stages(MyN).MultCode, UserSoilCodes, PointStartColumnRatio.X, FIXPOINT, 100, LoadGroup_NrOfLabels, MyFontMedium, MyFontMedium, False, DrawColor, DS)
+                        Call Draw_UserSoilCodeTableOnSide(g, DS.Stages(MyN).MultCode, SoilCodeDefaults.ColumnList, PointStartColumnRatio.X, FIXPOINT, 100, LoadGroup_NrOfLabels, MyFontMedium, MyFontMedium, False, DrawColor, DS)
                         FIXPOINT = FIXPOINT + (LoadGroup_NrOfLabels + 7) * 19 + 20 'so 3 n NEXT graphtext
 
                     End If

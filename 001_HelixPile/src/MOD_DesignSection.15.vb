@@ -355,7 +355,7 @@ Partial Module MOD_DesignSection
                     Else
 
 
-                        Draw_SoilCodeTableOnSide(g, SoilCodes(DS.Stages(MyN).SoilCode_Index),
+                        Draw_SoilCodeTableOnSide(g, SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index),
                                                                                      DS.Stages(MyN).SoilCode_Case,
                                                                                     StageLeftPosition.X, Tz_res, 100, Nlines, MyFontMedium, MyFontMedium, False, TextColor, DS,
                                                                        MyN)
@@ -378,13 +378,13 @@ Partial Module MOD_DesignSection
                                 NumbTotL = NumbTotL + 1
                             End If
                         Next
-                        Draw_UserDesignCodesG(g, DS.Stages(MyN), UserSoilCodes, 6, MyWidth - 600, MyHeight + Zo - 100 - 15 * NumbTotL,
+                        Draw_UserDesignCodesG(g, DS.Stages(MyN), SoilCodeDefaults.ColumnList, 6, MyWidth - 600, MyHeight + Zo - 100 - 15 * NumbTotL,
                                                                300, MyFontMedium, MyFontMedium)
 
                     Else
 
 
-                        Draw_UserSoilCodeTableOnSide(g, DS.Stages(MyN).MultCode, UserSoilCodes,
+                        Draw_UserSoilCodeTableOnSide(g, DS.Stages(MyN).MultCode, SoilCodeDefaults.ColumnList,
                                                                           StageLeftPosition.X, Tz_res, 100, Nlines, MyFontMedium, MyFontMedium, False, TextColor, DS)
                         Tz_res = Tz_res + ((Nlines + 7) * 19 + 20)
 

@@ -14,22 +14,22 @@ Module MOD_DesignSection
             tempUserCode.ResetCases(0)
             ' Slot 0 starts as case 0 of the first soil code. This stays in place when the stage
             ' neither uses a soil code nor selects this user code in multiple-code mode.
-            tempUserCode.S(0) = SoilCodes(0).S(0).Clone()
+            tempUserCode.S(0) = SoilCodeDefaults.Columns(0).S(0).Clone()
             'check if using a soil code 
             If Me.Stages(i).SoilCode_Use = True And Me.Stages(i).UseMultipleCodes = False Then
-                tempUserCode.Name = SoilCodes(Stages(i).SoilCode_Index).Name
-                tempUserCode.HasAASHTOdefs = SoilCodes(Stages(i).SoilCode_Index).HasAASHTOdefs
+                tempUserCode.Name = SoilCodeDefaults.Columns(Stages(i).SoilCode_Index).Name
+                tempUserCode.HasAASHTOdefs = SoilCodeDefaults.Columns(Stages(i).SoilCode_Index).HasAASHTOdefs
 
                 ' The case chosen by SoilCode_Case goes into slot 0, so later steps read only
                 ' S(0).
-                tempUserCode.S(0) = SoilCodes(Me.Stages(i).SoilCode_Index).S(Me.Stages(i).SoilCode_Case)
-                tempUserCode.HasGeneralCodeMode = SoilCodes(Me.Stages(i).SoilCode_Index).HasGeneralCodeMode
-                tempUserCode.GeneralCodeMode = SoilCodes(Me.Stages(i).SoilCode_Index).GeneralCodeMode
+                tempUserCode.S(0) = SoilCodeDefaults.Columns(Me.Stages(i).SoilCode_Index).S(Me.Stages(i).SoilCode_Case)
+                tempUserCode.HasGeneralCodeMode = SoilCodeDefaults.Columns(Me.Stages(i).SoilCode_Index).HasGeneralCodeMode
+                tempUserCode.GeneralCodeMode = SoilCodeDefaults.Columns(Me.Stages(i).SoilCode_Index).GeneralCodeMode
                 ' Exceptions are swallowed, so PileR may be left partly filled or empty while the
                 ' remaining steps still run.
                 Try
                     tempUserCode.PileR.Clear()
-                    For Each S In SoilCodes(Me.Stages(i).SoilCode_Index).PileR
+                    For Each S In SoilCodeDefaults.Columns(Me.Stages(i).SoilCode_Index).PileR
                         tempUserCode.PileR.Add(S.Clone())
                     Next
                 Catch ex As Exception
@@ -39,42 +39,42 @@ Module MOD_DesignSection
 
                 Try
                     tempUserCode.PileR_AASHTO.Clear()
-                    For j = 0 To SoilCodes(Me.Stages(i).SoilCode_Index).PileR_AASHTO.Count - 1
+                    For j = 0 To SoilCodeDefaults.Columns(Me.Stages(i).SoilCode_Index).PileR_AASHTO.Count - 1
                         tempUserCode.PileR_AASHTO.Add(New MOD_SoilCodes.Pile_ResistaceFactorsAASHTO)
-                        SoilCodes(Stages(i).SoilCode_Index).PileR_AASHTO(j).CopyTo(tempUserCode.PileR_AASHTO(j))
+                        SoilCodeDefaults.Columns(Stages(i).SoilCode_Index).PileR_AASHTO(j).CopyTo(tempUserCode.PileR_AASHTO(j))
                     Next
                 Catch ex As Exception
 
                 End Try
-                tempUserCode.ConsequenceFactors = MOD_SoilCodes.ConsequenceFactor.CloneList(SoilCodes(Stages(i).SoilCode_Index).ConsequenceFactors)
+                tempUserCode.ConsequenceFactors = MOD_SoilCodes.ConsequenceFactor.CloneList(SoilCodeDefaults.Columns(Stages(i).SoilCode_Index).ConsequenceFactors)
                 'check if we are using multiple codes
             ElseIf Me.Stages(i).UseMultipleCodes = True And Stages(i).Mult_Codes(SoilCodeIndex1) = True Then
-                tempUserCode.S(0) = UserSoilCodes(SoilCodeIndex1).S(0).Clone
-                tempUserCode.HasAASHTOdefs = UserSoilCodes(SoilCodeIndex1).HasAASHTOdefs
-                tempUserCode.HasGeneralCodeMode = UserSoilCodes(SoilCodeIndex1).HasGeneralCodeMode
-                tempUserCode.GeneralCodeMode = UserSoilCodes(SoilCodeIndex1).GeneralCodeMode
+                tempUserCode.S(0) = SoilCodeDefaults.ColumnList(SoilCodeIndex1).S(0).Clone
+                tempUserCode.HasAASHTOdefs = SoilCodeDefaults.ColumnList(SoilCodeIndex1).HasAASHTOdefs
+                tempUserCode.HasGeneralCodeMode = SoilCodeDefaults.ColumnList(SoilCodeIndex1).HasGeneralCodeMode
+                tempUserCode.GeneralCodeMode = SoilCodeDefaults.ColumnList(SoilCodeIndex1).GeneralCodeMode
                 Try
                     ' F_LPfavor is forced to 1 only for user codes in multiple-code mode.
                     tempUserCode.S(0).F_LPfavor = 1
-                    Dim imax1 As Integer = UserSoilCodes(SoilCodeIndex1).PileR.Count - 1
-                    tempUserCode.Name = UserSoilCodes(SoilCodeIndex1).Name
+                    Dim imax1 As Integer = SoilCodeDefaults.ColumnList(SoilCodeIndex1).PileR.Count - 1
+                    tempUserCode.Name = SoilCodeDefaults.ColumnList(SoilCodeIndex1).Name
                     tempUserCode.PileR.Clear()
                     For k = 0 To imax1
-                        tempUserCode.PileR.Add(UserSoilCodes(SoilCodeIndex1).PileR(k).Clone)
+                        tempUserCode.PileR.Add(SoilCodeDefaults.ColumnList(SoilCodeIndex1).PileR(k).Clone)
                     Next
                 Catch ex As Exception
                 End Try
 
                 Try
-                    Dim imax0 As Integer = UserSoilCodes(SoilCodeIndex1).PileR_AASHTO.Count - 1
+                    Dim imax0 As Integer = SoilCodeDefaults.ColumnList(SoilCodeIndex1).PileR_AASHTO.Count - 1
                     tempUserCode.PileR_AASHTO.Clear()
                     For k = 0 To imax0
                         tempUserCode.PileR_AASHTO.Add(New MOD_SoilCodes.Pile_ResistaceFactorsAASHTO)
-                        UserSoilCodes(SoilCodeIndex1).PileR_AASHTO(k).CopyTo(tempUserCode.PileR_AASHTO(k))
+                        SoilCodeDefaults.ColumnList(SoilCodeIndex1).PileR_AASHTO(k).CopyTo(tempUserCode.PileR_AASHTO(k))
                     Next
                 Catch ex As Exception
                 End Try
-                tempUserCode.ConsequenceFactors = MOD_SoilCodes.ConsequenceFactor.CloneList(UserSoilCodes(SoilCodeIndex1).ConsequenceFactors)
+                tempUserCode.ConsequenceFactors = MOD_SoilCodes.ConsequenceFactor.CloneList(SoilCodeDefaults.ColumnList(SoilCodeIndex1).ConsequenceFactors)
             End If
             If Me.ConsequenceIndex >= 0 Then
                 If tempUserCode.ConsequenceFactors Is Nothing = False Then
@@ -84,7 +84,7 @@ Module MOD_DesignSection
                         ' S(0) and the AASHTO factors are adjusted by c, while PileR is multiplied
                         ' by 1 / c. A PhiFactor of zero makes 1 / c infinite. An index outside the
                         ' list, or no list, leaves all factors unadjusted.
-                        MOD_SoilCodes.SoilCodeCaseAdjustPHIresistances(tempUserCode.S(0), c)
+                        SoilCodeDefaults.SoilCodeCaseAdjustPHIresistances(tempUserCode.S(0), c)
                         MOD_SoilCodes.PileResistanceFactors.MultiplyListByFactors(tempUserCode.PileR, 1 / c)
                         MOD_SoilCodes.Pile_ResistaceFactorsAASHTO.AdjustListFactors(tempUserCode.PileR_AASHTO, c)
                     End If

@@ -45,7 +45,7 @@ Partial Module MOD_DesignSection
             End If
             Try
                 If DS.Stages(MyN).SoilCode_Use Then
-                    FS = SoilCodes(DS.Stages(MyN).SoilCode_Index).PileR(2).GammaB(SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
+                    FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(2).GammaB(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim K As Integer = DS.Return_UserCodeIndex()
@@ -77,8 +77,8 @@ Partial Module MOD_DesignSection
             F_Skin = FS
             Try
                 If DS.Stages(MyN).SoilCode_Use Then
-                    FS = SoilCodes(DS.Stages(MyN).SoilCode_Index).PileR(2).GammaST(SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
-                    F_Skin = SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Qskin
+                    FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(2).GammaST(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
+                    F_Skin = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Qskin
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
                     Dim K As Integer = DS.Return_UserCodeIndex()
@@ -114,14 +114,14 @@ Partial Module MOD_DesignSection
                     Return 1 / HA.Return_PHI_g_ULT(HA.RiskSettings, -1)
                 End If
                 If DS.Stages(MyN).SoilCode_Use Then
-                    If SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RiskBasedMethodForPileCapacity > 0 Then
+                    If SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RiskBasedMethodForPileCapacity > 0 Then
                         'risk factor already defined in the soil code
-                        Return 1 / HA.Return_PHI_g_ULT(HA.RiskSettings, SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RiskBasedMethodForPileCapacity)
+                        Return 1 / HA.Return_PHI_g_ULT(HA.RiskSettings, SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RiskBasedMethodForPileCapacity)
                     Else
                         ' Non-AASHTO codes map pile types -1, 1, 3 and 4 to index 1, type 2 to
                         ' index 0, and types 5 and 6 to index 2. Any other type keeps the index
                         ' already set.
-                        If Not SoilCodes(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs Then
+                        If Not SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs Then
                             Select Case PILE_TYPE
                                 Case -1, 1, 3, 4
                                     QCindex = 1
@@ -130,7 +130,7 @@ Partial Module MOD_DesignSection
                                 Case 5, 6
                                     QCindex = 2
                             End Select
-                            FS = SoilCodes(DS.Stages(MyN).SoilCode_Index).PileR(QCindex).GammaB(SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
+                            FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(QCindex).GammaB(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
                         Else
                             ' Under AASHTO every type starts at index 1 (SPT), so -1, 5, 6 and
                             ' unlisted types use it. Only type 4 goes to 2 and type 2 goes to 0.
@@ -147,7 +147,7 @@ Partial Module MOD_DesignSection
                             End Select
                             ' AASHTO codes store resistance factors, so FS is their reciprocal.
                             ' Example: phi 0.5 gives FS 2.
-                            FS = 1 / SoilCodes(DS.Stages(MyN).SoilCode_Index).PileR_AASHTO(QCindex).Return_TipResist(SL.SoilType, QCindex)
+                            FS = 1 / SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR_AASHTO(QCindex).Return_TipResist(SL.SoilType, QCindex)
                         End If
                     End If
                 End If
@@ -215,7 +215,7 @@ Partial Module MOD_DesignSection
                 If DS.Stages(MyN).SoilCode_Use Then
                     ' No shaft factor is read from AASHTO codes, so for them FS and F_Skin keep
                     ' the user or custom value.
-                    If Not SoilCodes(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs Then
+                    If Not SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs Then
                         Select Case PILE_TYPE
                             Case -1, 1, 3, 4
                                 QCindex = 1
@@ -225,11 +225,11 @@ Partial Module MOD_DesignSection
                                 QCindex = 2
                         End Select
                         If OptIsTension = False Then
-                            FS = SoilCodes(DS.Stages(MyN).SoilCode_Index).PileR(QCindex).GammaS(SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
+                            FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(QCindex).GammaS(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
                         Else
-                            FS = SoilCodes(DS.Stages(MyN).SoilCode_Index).PileR(QCindex).GammaST(SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
+                            FS = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(QCindex).GammaST(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles)
                         End If
-                        F_Skin = SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Qskin
+                        F_Skin = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Qskin
                     End If
                 End If
                 If DS.Stages(MyN).UseMultipleCodes Then
@@ -271,7 +271,7 @@ Partial Module MOD_DesignSection
         Public Function Return_SoilCodePileType(ByRef MyN As Integer, ByRef DS As DesignSection, ByRef PILE_TYPE As Integer) As Integer
             Dim QCindex As Integer = 2
             If DS.Stages(MyN).SoilCode_Use Then
-                If Not SoilCodes(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs Then
+                If Not SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs Then
                     Select Case PILE_TYPE
                         Case -1, 1, 3, 4
                             QCindex = 1

@@ -544,7 +544,7 @@ L0:
                 ' in use.
                 If MyST.UseMultipleCodes = True OrElse UseSlopeSearchCode = False Then
                     If MySoil.UseInVariation And MyST.SoilCode_Use And MyST.UseMultipleCodes = False Then
-                        F_Su = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                        F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
                     Else
                         GoTo L2
                     End If

@@ -434,8 +434,8 @@ Partial Module MOD_DesignSection
                         'Find All Soil Codes Per Case
 
                         If (CodeIndex >= 0) Then
-                            S(2, iStage_cur) = SoilCodes(CodeIndex).Name
-                            S(3, iStage_cur) = SoilCodes(CodeIndex).S(CaseIndex).Name
+                            S(2, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).Name
+                            S(3, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).S(CaseIndex).Name
                         Else
                             S(2, iStage_cur) = "Service Design"
                             S(3, iStage_cur) = "Service"
@@ -460,8 +460,8 @@ Partial Module MOD_DesignSection
                                 CaseIndex = DS(i).Stages(iStage).SoilCode_Case
                             End If
                             If (CodeIndex >= 0) Then
-                                S(2, iStage_cur) = SoilCodes(CodeIndex).Name
-                                S(3, iStage_cur) = SoilCodes(CodeIndex).S(CaseIndex).Name
+                                S(2, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).Name
+                                S(3, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).S(CaseIndex).Name
                             Else
                                 S(2, iStage_cur) = "Service Design"
                                 S(3, iStage_cur) = "Service"
@@ -541,7 +541,7 @@ Partial Module MOD_DesignSection
                     S(1, iStage_cur) = "All Stages"
 
                     If (CInt(Steel_Ignore) >= 0) Then
-                        S(2, iStage_cur) = SoilCodes(CInt(Steel_Ignore)).Name
+                        S(2, iStage_cur) = SoilCodeDefaults.Columns(CInt(Steel_Ignore)).Name
                     Else
                         S(2, iStage_cur) = "Service Design"
                         S(3, iStage_cur) = "Service"
@@ -563,7 +563,7 @@ Partial Module MOD_DesignSection
                             Steel_Ignore = (DS(i).Stages(iStage).SoilCode_Index <> 0)
                         End If
                         If (CInt(Steel_Ignore) >= 0) Then
-                            S(2, iStage_cur) = SoilCodes(CInt(Steel_Ignore)).Name
+                            S(2, iStage_cur) = SoilCodeDefaults.Columns(CInt(Steel_Ignore)).Name
                         Else
                             S(2, iStage_cur) = "Service Design"
                             S(3, iStage_cur) = "Service"

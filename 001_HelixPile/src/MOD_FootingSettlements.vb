@@ -83,7 +83,7 @@ Module MOD_FootingSettlements
             'set soil transition condition
             Dim tempUserCode As New MOD_SoilCodes.General_SoilCode
             Dim UniqueID As Integer = DS.Return_UserCodeIndex()
-            MOD_SoilCodes.Reset_SoilCode(tempUserCode)
+            SoilCodeDefaults.Reset_SoilCode(tempUserCode)
             DS.Return_TempUserCode(MyN, UniqueID, tempUserCode)
             Dim B As New MOD_BoringClass.Boring(False)
             B = DS.BoringAtX(x, MyN, MySoils)
@@ -154,7 +154,7 @@ Module MOD_FootingSettlements
             'set soil transition condition
             Dim tempUserCode As New MOD_SoilCodes.General_SoilCode
             Dim UniqueID As Integer = DS.Return_UserCodeIndex()
-            MOD_SoilCodes.Reset_SoilCode(tempUserCode)
+            SoilCodeDefaults.Reset_SoilCode(tempUserCode)
             DS.Return_TempUserCode(MyN, UniqueID, tempUserCode)
             Dim B As New MOD_BoringClass.Boring(False)
             B = DS.BoringAtX(x, MyN, MySoils)

@@ -19,8 +19,8 @@ Partial Module MOD_HelicalPileAnalysisSettings
             UsesEC7pileRfactors = False
 
             If DS.Stages(MyN).SoilCode_Use Then
-                If SoilCodes(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs = False Then
-                    If SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).IsService = False Then
+                If SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs = False Then
+                    If SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).IsService = False Then
                         Return True
                     End If
                 End If
@@ -55,7 +55,7 @@ Partial Module MOD_HelicalPileAnalysisSettings
             Try
                 If DS.Stages(MyN).SoilCode_Use Then
 
-                    If SoilCodes(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs = False Then
+                    If SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).HasAASHTOdefs = False Then
                         Select Case PILE_TYPE
                             Case Is = 5, 6
                                 RFind = 2
@@ -64,21 +64,21 @@ Partial Module MOD_HelicalPileAnalysisSettings
                             Case Is = 2
                                 RFind = 0
                         End Select
-                        Rcomb = SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles
+                        Rcomb = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).RcombPiles
                         ' i is moved on before each write, so it always points at the last filled
                         ' row. s must have room for up to eight more rows when both branches run.
                         i += 1
                         s(0, i) = "EC7 R.shaft"
-                        s(1, i) = Math.Round(SoilCodes(DS.Stages(MyN).SoilCode_Index).PileR(RFind).GammaS(Rcomb), 3)
+                        s(1, i) = Math.Round(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(RFind).GammaS(Rcomb), 3)
                         i += 1
                         s(0, i) = "EC7 R.shaft.Tens"
-                        s(1, i) = Math.Round(SoilCodes(DS.Stages(MyN).SoilCode_Index).PileR(RFind).GammaST(Rcomb), 3)
+                        s(1, i) = Math.Round(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(RFind).GammaST(Rcomb), 3)
                         i += 1
                         s(0, i) = "EC7 R.bond"
-                        s(1, i) = Math.Round(SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Qskin, 3)
+                        s(1, i) = Math.Round(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Qskin, 3)
                         i += 1
                         s(0, i) = "EC7 R.bearing"
-                        s(1, i) = Math.Round(SoilCodes(DS.Stages(MyN).SoilCode_Index).PileR(RFind).GammaB(Rcomb), 3)
+                        s(1, i) = Math.Round(SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).PileR(RFind).GammaB(Rcomb), 3)
 
                     End If
                 End If

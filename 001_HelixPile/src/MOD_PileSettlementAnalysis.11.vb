@@ -83,7 +83,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' kept.
                 tw = MODwater.Water_EL(MyN, STRP.X(i), DS, NHid)
                 Dim uWater As Double = MODwater.Water_UatXYZ(MyN, DS, STRP.X(i), STRP.Z(i), 0, DS.ProjectInfo)
-                SVEatTop = SVE(MyN, STRP.X(i), STRP.Z(i), tw, uWater, MyB, False, MyU, MySoils, DS, True, False, MOD_SoilCodes.SoilCodes(0), False, P3)
+                SVEatTop = SVE(MyN, STRP.X(i), STRP.Z(i), tw, uWater, MyB, False, MyU, MySoils, DS, True, False, SoilCodeDefaults.Columns(0), False, P3)
             End If
 
             ' Any exception ends the loop quietly. Points after the failing one keep the cleared
@@ -113,7 +113,7 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
 
                     'PERFORMS MAIN TASKS HERE****************************
-                    STRP.SVeff(i) = SVE(MyN, STRP.X(i), STRP.Z(i), tw, tempU, MyB, True, MyU, MySoils, DS, True, False, MOD_SoilCodes.SoilCodes(0), False, P3) - SVEatTop
+                    STRP.SVeff(i) = SVE(MyN, STRP.X(i), STRP.Z(i), tw, tempU, MyB, True, MyU, MySoils, DS, True, False, SoilCodeDefaults.Columns(0), False, P3) - SVEatTop
                     ' Total stress is effective stress plus pore pressure, for example 70 + 30 =
                     ' 100.
                     STRP.SVtot(i) = STRP.SVeff(i) + tempU

@@ -52,7 +52,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' depends on the water level.
             Dim sigma_v_ksf As Double =
                 SVE(MyN, P.X, P.Z, h, gamma_w_ft, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1,
-                    True, UseCustomLineMode, SoilCodes(0), False, P3)
+                    True, UseCustomLineMode, SoilCodeDefaults.Columns(0), False, P3)
 
             MyXL.Add_SimpleText("For compression: Examine SPT blow counts from El. " & Math.Round(P.Z, 3) & GeneralInfo.UnitL & " to El. " & Math.Round(P.Z - Leff_tens, 3) &
                 GeneralInfo.UnitL)
@@ -155,7 +155,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim sigma_v_ksf As Double =
                 SVE(MyN, P.X, P.Z, h, gamma_w_ft, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1,
-                    True, UseCustomLineMode, SoilCodes(0), False, P3)
+                    True, UseCustomLineMode, SoilCodeDefaults.Columns(0), False, P3)
 
             MyXL.Add_SimpleText("For compression: Examine initial SPT blow counts from El. " & Math.Round(P.Z, 3) & GeneralInfo.UnitL & " to El. " & Math.Round(P.Z - Leff_tens, 3) &
                 GeneralInfo.UnitL)

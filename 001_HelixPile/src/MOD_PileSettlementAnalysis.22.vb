@@ -43,7 +43,7 @@ Partial Module MOD_PileSettlementAnalysis
             End If
             Dim Le As Double = P.D * DS1.ProjectInfo.ConvDX * SoilH
 
-            Dim OVB_EFF_Z As Double = SVE(MyN, P.X, P.Z, EL_WT, Uat, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, SoilCodes(0), False, P3)
+            Dim OVB_EFF_Z As Double = SVE(MyN, P.X, P.Z, EL_WT, Uat, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, SoilCodeDefaults.Columns(0), False, P3)
 
             Dim XX As String
             XX = "For compression: Examine DCP N10 counts from El. " & Math.Round(P.Z, 3) & GeneralInfo.UnitL & " to El. " & Math.Round(P.Z - Le, 3) & GeneralInfo.UnitL

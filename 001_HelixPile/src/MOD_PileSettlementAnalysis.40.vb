@@ -51,7 +51,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             Dim eqX As Double, eqY As Double, eqZ As Double  'user seismic codes
             Dim EqCode As New MOD_SoilCodes.General_SoilCode
-            MOD_SoilCodes.Reset_SoilCode(EqCode)
+            SoilCodeDefaults.Reset_SoilCode(EqCode)
             DS.Return_TempUserCode(iST, DS.Return_UserCodeIndex, EqCode)
             eqX = DS.Return_EQx(iST, EqCode)
             eqY = DS.Return_EQy(iST, EqCode)

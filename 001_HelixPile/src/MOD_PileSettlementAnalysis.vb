@@ -118,7 +118,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' A new code is built for each stage. It is reset and then filled with that
                 ' stage's temporary user code, whose first entry supplies the resistance factor.
                 Dim MYCODE As MOD_SoilCodes.General_SoilCode = New MOD_SoilCodes.General_SoilCode
-                Call MOD_SoilCodes.Reset_SoilCode(MYCODE)
+                Call SoilCodeDefaults.Reset_SoilCode(MYCODE)
                 Call DS.Return_TempUserCode(MyN, DS.Return_UserCodeIndex, MYCODE)
                 ' Both directions are resized before the active check, so inactive or skipped
                 ' stages still get fresh, empty lateral results.
@@ -327,7 +327,7 @@ Partial Module MOD_PileSettlementAnalysis
             Dim MyN As Integer
             For MyN = 0 To RES.IsActive.GetUpperBound(0)
                 Dim MYCODE As MOD_SoilCodes.General_SoilCode = New MOD_SoilCodes.General_SoilCode
-                Call MOD_SoilCodes.Reset_SoilCode(MYCODE)
+                Call SoilCodeDefaults.Reset_SoilCode(MYCODE)
                 Call DS.Return_TempUserCode(MyN, DS.Return_UserCodeIndex, MYCODE)
                 RES.Redim_LateralStageResults(RES.LateralPY(MyN), HA(MyN))
                 RES.Redim_LateralStageResults(RES.LateralPY_YY(MyN), HA(MyN))

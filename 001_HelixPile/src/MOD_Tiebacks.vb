@@ -1282,7 +1282,7 @@ Module MOD_Tiebacks
 
             ShortTermU = Water_U(MyN, GWT, X, Y, MyU, DS.ProjectInfo, DS)
             If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X, DS, MyB, MySoils, P3)
-            sig1 = SVE(MyN, X, Y, RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
+            sig1 = SVE(MyN, X, Y, RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodeDefaults.Columns(0), False)
 
             'Horizontal stress from KO of that soil (Approximate method)
             MySL = SoilAt_XYZ(MyN, X, Y, MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
@@ -1395,7 +1395,7 @@ Module MOD_Tiebacks
                     If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(0), DS, MyB, MySoils, P3)
 
                     'Vertical SigV Effective
-                    D1(0) = SVE(MyN, X(0), Y(0), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
+                    D1(0) = SVE(MyN, X(0), Y(0), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodeDefaults.Columns(0), False)
                     ' B is the grout diameter in the length unit of the support coordinates.
                     B(0) = Dfix / DS.ProjectInfo.ConvLD
                     DX1 = MyTB.Lfix / nF
@@ -1474,7 +1474,7 @@ Module MOD_Tiebacks
                         ShortTermU = Water_UatXYZ(MyN, GWT, MyST, MyST, X(i), Y(i), 0.0#, MyU, DS.ProjectInfo, DS)
                         If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, X(i), DS, MyB, MySoils, P3)
 
-                        D1(i) = SVE(MyN, X(i), Y(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
+                        D1(i) = SVE(MyN, X(i), Y(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodeDefaults.Columns(0), False)
                         B(i) = B(0)
 
                         MySL = SoilAt_XYZ(MyN, X(i), Y(i), MyST, MyB, MySoils, tempUserCode, False, DS, False, UseSlopeCodeB, False)
@@ -1708,7 +1708,7 @@ Module MOD_Tiebacks
                     If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(0), DS, MyB, MySoils, P3)
 
                     'Vertical SigV Effective and total
-                    STRP.SVeff(0) = SVE(MyN, STRP.X(0), STRP.Z(0), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
+                    STRP.SVeff(0) = SVE(MyN, STRP.X(0), STRP.Z(0), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodeDefaults.Columns(0), False)
                     ' Total vertical stress is rebuilt as effective stress plus the pore pressure
                     ' at the node.
                     STRP.SVtot(0) = STRP.SVeff(0) + ShortTermU
@@ -1790,7 +1790,7 @@ Module MOD_Tiebacks
                         ShortTermU = Water_UatXYZ(MyN, GWT, MyST, MyST, STRP.X(i), STRP.Z(i), 0.0#, MyU, DS.ProjectInfo, DS)
                         If UseCustomLineMode Then DS.LayerLines(0).GenerateEquivalentBoringAtX(MyN, STRP.X(i), DS, MyB, MySoils, P3)
 
-                        STRP.SVeff(i) = SVE(MyN, STRP.X(i), STRP.Z(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodes(0), False)
+                        STRP.SVeff(i) = SVE(MyN, STRP.X(i), STRP.Z(i), RWT, ShortTermU, MyST, MyB, True, MyU, MySoils, DS, True, False, SoilCodeDefaults.Columns(0), False)
                         STRP.SVtot(i) = STRP.SVeff(i) + ShortTermU
                         B(i) = B(0)
 

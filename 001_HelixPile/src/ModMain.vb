@@ -528,14 +528,14 @@ Partial Module ModMain
                     ST2.MultCode.Add(My.Clone)
                 Next
             Catch ex As Exception
-                Dim MyMaxSoil As Integer = UserSoilCodes.Count - 1
+                Dim MyMaxSoil As Integer = SoilCodeDefaults.ColumnList.Count - 1
                 If ST2.MultCode.Count = 0 Then
                     ST2.MultCode.Add(New MultCodeUse With {.UseCode = True})
                 End If
             End Try
         Else
             Try
-                Dim MyDummy As Integer = UserSoilCodes.Count - 1
+                Dim MyDummy As Integer = SoilCodeDefaults.ColumnList.Count - 1
                 If ST2.MultCode.Count = 0 Then
                     ST2.MultCode.Add(New MultCodeUse With {.UseCode = False})
                 End If

@@ -74,7 +74,7 @@ Partial Module MOD_PileSettlementAnalysis
             ' give effective stress at the plate.
             ERplateWT = Water_UatXYZ(MyN, DS1, P.X, P.Z, 0, DS1.ProjectInfo)
             ERplateWTEL = Water_EL(MyN, P.X, DS1, WaterFlag)
-            ERplate = SVE(MyN, P.X, P.Z, ERplateWTEL, ERplateWT, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, SoilCodes(0), False, P3)
+            ERplate = SVE(MyN, P.X, P.Z, ERplateWTEL, ERplateWT, MyB, True, DS1.ProjectInfo.UnitSystem, MySoils, DS1, True, UseCustomLineMode, SoilCodeDefaults.Columns(0), False, P3)
 
             '2. COMPUTE VERTICAL EFFECTIVE STRESS AT PILE PLATE
             MyXL.Add_SimpleEqual("Water table EL", "GWT", Math.Round(ERplateWTEL, 3), Project3D.GeneralInfo.UnitL)

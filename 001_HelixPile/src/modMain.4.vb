@@ -729,15 +729,15 @@ Partial Module ModMain
                 tempCu = 1.0#
 
                 If Not UseSoilNailMassB Then
-                    F_Fr = MOD_SoilCodes.SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Fr
-                    F_c = MOD_SoilCodes.SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_C
-                    F_Su = MOD_SoilCodes.SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Su
-                    F_PL = MOD_SoilCodes.SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_PL
+                    F_Fr = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Fr
+                    F_c = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_C
+                    F_Su = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_Su
+                    F_PL = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_PL
                 Else
-                    F_Fr = MOD_SoilCodes.SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_FrNailM
-                    F_c = MOD_SoilCodes.SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_CnailM
-                    F_Su = MOD_SoilCodes.SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_SuNailM
-                    F_PL = MOD_SoilCodes.SoilCodes(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_PL
+                    F_Fr = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_FrNailM
+                    F_c = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_CnailM
+                    F_Su = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_SuNailM
+                    F_PL = SoilCodeDefaults.Columns(DS.Stages(MyN).SoilCode_Index).S(DS.Stages(MyN).SoilCode_Case).F_PL
                 End If
             End If
 
