@@ -1,6 +1,9 @@
 Imports System.Math
 
 Partial Module SteelDesignChecks
+    ' Opening and closing of a plain text line of a FractionBuilder, as its Add_SimpleText writes them.
+    Private Const ocr_income As String = "<item xml:space=""preserve"">"
+    Private Const ocr_outcome As String = "</item>"
     Partial Public Class BeamChecker
         Public Function MuX_AISC_360_22(ByRef ShapeSteel As SteelBeamXml.SteelBeamSection, ByRef DsgMember As SteelBeamXml.BeamCheckData,
                                         ByRef Fu As SteelCodes.SteelCode, ByRef EqnStr As String,
