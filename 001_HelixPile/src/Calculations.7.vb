@@ -84,7 +84,7 @@ Partial Module Calculations
                         Proj.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(i_sch, res.XCoord(BinaryResources.GetInt(1)), Proj, Options, HU_L, Boringcoll)
                     End If
 
-                    res.SVeff(BinaryResources.GetInt(1)) = SurfaceCalculations.SVE(i_sch, res.XCoord(BinaryResources.GetInt(1)), res.ZCoord(BinaryResources.GetInt(1)), watz_v, watu_v, SL, Options, BinaryResources.GetInt(0) <> 0, SDCT, HU_L, Proj, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0, SoilCodeDefaults.ProjectSections(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0)
+                    res.SVeff(BinaryResources.GetInt(1)) = SurfaceCalculations.SVE(i_sch, res.XCoord(BinaryResources.GetInt(1)), res.ZCoord(BinaryResources.GetInt(1)), watz_v, watu_v, SL, Options, BinaryResources.GetInt(0) <> 0, SDCT, HU_L, Proj, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0, SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0)
                     res.SVtot(j) = res.SVeff(j) + watu_v
                     Pelm(BinaryResources.GetInt(1)) = Dfix / Proj.ProjectInfo.z
                     Pelm_1 = DR_int.Lfix / NumSegments
@@ -157,7 +157,7 @@ Partial Module Calculations
                             Proj.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(i_sch, res.XCoord(j), Proj, Options, HU_L, Boringcoll)
                         End If
 
-                        res.SVeff(j) = SurfaceCalculations.SVE(i_sch, res.XCoord(j), res.ZCoord(j), watz_v, watu_v, SL, Options, BinaryResources.GetInt(0) <> 0, SDCT, HU_L, Proj, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0, SoilCodeDefaults.ProjectSections(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0)
+                        res.SVeff(j) = SurfaceCalculations.SVE(i_sch, res.XCoord(j), res.ZCoord(j), watz_v, watu_v, SL, Options, BinaryResources.GetInt(0) <> 0, SDCT, HU_L, Proj, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0, SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), BinaryResources.GetInt(1) <> 0)
                         res.SVtot(j) = res.SVeff(j) + watu_v
                         Pelm(j) = Pelm(BinaryResources.GetInt(1))
 

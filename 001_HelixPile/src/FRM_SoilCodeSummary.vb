@@ -15,13 +15,13 @@ Partial Public Class FRM_SoilCodeSummary
         InitFormLocale()
         ' Add any initialization after the InitializeComponent() call.
 
-        For m As Integer = 0 To ProjectSections.GetUpperBound(0)
-            CodeComboBox.Items.Add(ProjectSections(m).Name)
-            CodeComboBox2.Items.Add(ProjectSections(m).Name)
+        For m As Integer = 0 To SoilCodeDefaults.Columns.GetUpperBound(0)
+            CodeComboBox.Items.Add(SoilCodeDefaults.Columns(m).Name)
+            CodeComboBox2.Items.Add(SoilCodeDefaults.Columns(m).Name)
         Next
-        For l As Integer = 0 To ProjectSections(0).Cases.Count - 1
-            CaseComboBox.Items.Add(ProjectSections(0).Cases(l).Name)
-            StandardCombo.Items.Add(ProjectSections(0).Cases(l).Name)
+        For l As Integer = 0 To SoilCodeDefaults.Columns(0).Cases.Count - 1
+            CaseComboBox.Items.Add(SoilCodeDefaults.Columns(0).Cases(l).Name)
+            StandardCombo.Items.Add(SoilCodeDefaults.Columns(0).Cases(l).Name)
         Next
         UpdateDSgrid(DesignSections)
         Try
@@ -118,12 +118,12 @@ Partial Public Class FRM_SoilCodeSummary
         Try
             Dim i1 As Integer = e.RowIndex
             If _codeIndexes(i1) >= 0 Then
-                UpdateCaseGrid(ProjectSections(_codeIndexes(i1)).Cases(_caseIndexes(i1)))
+                UpdateCaseGrid(SoilCodeDefaults.Columns(_codeIndexes(i1)).Cases(_caseIndexes(i1)))
                 CaseGroupBox.Visible = True
             ElseIf _codeIndexes(i1) = BinaryResources.GetInt(176) Then
                 CaseGroupBox.Visible = False
             Else
-                UpdateCaseGrid(ProjectSections(0).Cases(0))
+                UpdateCaseGrid(SoilCodeDefaults.Columns(0).Cases(0))
                 CaseGroupBox.Visible = True
             End If
         Catch ex As Exception
@@ -157,8 +157,8 @@ Partial Public Class FRM_SoilCodeSummary
         Dim i1 As Integer = CodeComboBox.SelectedIndex
         Try
             CaseComboBox.Items.Clear()
-            For i = 0 To ProjectSections(i1).Cases.Count - 1
-                CaseComboBox.Items.Add(ProjectSections(i1).Cases(i).Name)
+            For i = 0 To SoilCodeDefaults.Columns(i1).Cases.Count - 1
+                CaseComboBox.Items.Add(SoilCodeDefaults.Columns(i1).Cases(i).Name)
             Next
             CaseComboBox.SelectedIndex = 0
         Catch ex As Exception

@@ -210,7 +210,7 @@ Partial Module FlowBoundaryHelpers
 
 
         If myOpenPit.Walls(0).S(SlabI).fm Then
-            SigmaV_Slab_Above(0) = SummaryTableBuilder.Slab_VerticalStressAtXZ(SlabI, X_Slab(0), EL_Slab(0), myOpenPit, SoilCodeDefaults.ProjectSections(0), myFEMMODEL.Slabs)
+            SigmaV_Slab_Above(0) = SummaryTableBuilder.Slab_VerticalStressAtXZ(SlabI, X_Slab(0), EL_Slab(0), myOpenPit, SoilCodeDefaults.Columns(0), myFEMMODEL.Slabs)
             Slab_QfieldSurcharges(0) = SoilSpringSetup.QfieldSuchargesAtX(SlabI, X_Slab(0), myOpenPit.Surcharges)
 
             ' Both ends of one wall use the higher of that wall's two bottom elevations.
@@ -222,7 +222,7 @@ Partial Module FlowBoundaryHelpers
 
         If myOpenPit.Walls(0).S(SlabI).fn = True Then
 
-            SigmaV_Slab_Above(1) = SummaryTableBuilder.Slab_VerticalStressAtXZ(SlabI, X_Slab(1), EL_Slab(1), myOpenPit, SoilCodeDefaults.ProjectSections(0), myFEMMODEL.Slabs)
+            SigmaV_Slab_Above(1) = SummaryTableBuilder.Slab_VerticalStressAtXZ(SlabI, X_Slab(1), EL_Slab(1), myOpenPit, SoilCodeDefaults.Columns(0), myFEMMODEL.Slabs)
             Slab_QfieldSurcharges(1) = SoilSpringSetup.QfieldSuchargesAtX(SlabI, X_Slab(1), myOpenPit.Surcharges)
 
             SigmaV_Slab_Below(1) = Math.Max(EL_Slab_Bottom(0), EL_Slab_Bottom(1))
@@ -233,7 +233,7 @@ Partial Module FlowBoundaryHelpers
 
             If myOpenPit.Walls(1).S(SlabI).fm Then
 
-                SigmaV_Slab_Above(2) = SummaryTableBuilder.Slab_VerticalStressAtXZ(SlabI, X_Slab(2), EL_Slab(2), myOpenPit, SoilCodeDefaults.ProjectSections(0), myFEMMODEL.Slabs)
+                SigmaV_Slab_Above(2) = SummaryTableBuilder.Slab_VerticalStressAtXZ(SlabI, X_Slab(2), EL_Slab(2), myOpenPit, SoilCodeDefaults.Columns(0), myFEMMODEL.Slabs)
                 Slab_QfieldSurcharges(2) = SoilSpringSetup.QfieldSuchargesAtX(SlabI, X_Slab(2), myOpenPit.Surcharges)
 
                 SigmaV_Slab_Below(2) = Math.Max(EL_Slab_Bottom(2), EL_Slab_Bottom(3))
@@ -242,7 +242,7 @@ Partial Module FlowBoundaryHelpers
 
 
             If myOpenPit.Walls(1).S(SlabI).fn = True Then
-                SigmaV_Slab_Above(3) = SummaryTableBuilder.Slab_VerticalStressAtXZ(SlabI, X_Slab(3), EL_Slab(3), myOpenPit, SoilCodeDefaults.ProjectSections(0), myFEMMODEL.Slabs)
+                SigmaV_Slab_Above(3) = SummaryTableBuilder.Slab_VerticalStressAtXZ(SlabI, X_Slab(3), EL_Slab(3), myOpenPit, SoilCodeDefaults.Columns(0), myFEMMODEL.Slabs)
                 Slab_QfieldSurcharges(3) = SoilSpringSetup.QfieldSuchargesAtX(SlabI, X_Slab(3), myOpenPit.Surcharges)
                 SigmaV_Slab_Below(3) = Math.Max(EL_Slab_Bottom(2), EL_Slab_Bottom(3))
                 Stresses(3) = Math.Max((SigmaV_Slab_Below(3) - EL_Slab(3)) * ABC, 0)

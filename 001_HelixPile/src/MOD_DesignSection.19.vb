@@ -454,18 +454,18 @@ Partial Module MOD_DesignSection
             Dim FS_STRwall As Double = 1.7
             Dim FS_STRhorizontalCompBrace As Double = 0.5
 
-            ConcreteCodeIndex = GeneralCodeModes(GeneralType).CodeIndex_Wall_CONC
-            SteelCodeIndexALL = GeneralCodeModes(GeneralType).CodeIndex_SupportALL_STEEL
-            SteelCodeIndexULT = GeneralCodeModes(GeneralType).CodeIndex_SupportULT_STEEL
-            FS_ULT = GeneralCodeModes(GeneralType).FS_ULT
+            ConcreteCodeIndex = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_Wall_CONC
+            SteelCodeIndexALL = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_SupportALL_STEEL
+            SteelCodeIndexULT = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_SupportULT_STEEL
+            FS_ULT = SoilCodeDefaults.CodeModes(GeneralType).FS_ULT
             FS_STR = SteelCodes(SteelCodeIndexALL).Rtb
 
-            j = GeneralCodeModes(GeneralType).CodeIndex_Wall_STEEL
-            FS_Geo = GeneralCodeModes(GeneralType).FS_GEO
+            j = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_Wall_STEEL
+            FS_Geo = SoilCodeDefaults.CodeModes(GeneralType).FS_GEO
 
-            FS_STRwall = GeneralCodeModes(GeneralType).FS_ULTservice
+            FS_STRwall = SoilCodeDefaults.CodeModes(GeneralType).FS_ULTservice
             '05/31/2022
-            FS_STRhorizontalCompBrace = GeneralCodeModes(GeneralType).FS_MinClassicToe
+            FS_STRhorizontalCompBrace = SoilCodeDefaults.CodeModes(GeneralType).FS_MinClassicToe
 
             ConcCodeIndex = ConcreteCodeIndex
             MySupportConcCodeALL = ConcreteCodeIndex
@@ -477,15 +477,15 @@ Partial Module MOD_DesignSection
 
             FS_STR = SteelCodes(SteelCodeIndexALL).Rtb
             FS_STRhighstrength = SteelCodes(MySupportSteelCodeALL).RtbFULT
-            If GeneralCodeModes(GeneralType).Use_CustomFSallSTRtiebacks Then
-                FS_STR = GeneralCodeModes(GeneralType).FS_TiebackSTR
-                FS_STRhighstrength = GeneralCodeModes(GeneralType).FS_TiebackSTRhighstrength
+            If SoilCodeDefaults.CodeModes(GeneralType).Use_CustomFSallSTRtiebacks Then
+                FS_STR = SoilCodeDefaults.CodeModes(GeneralType).FS_TiebackSTR
+                FS_STRhighstrength = SoilCodeDefaults.CodeModes(GeneralType).FS_TiebackSTRhighstrength
             End If
             ' The brace factor is 90 percent of the tieback factor, with a floor of 0.5. 0.6 gives
             ' 0.54, and 0.5 gives 0.5.
             FS_STRhorizontalCompBrace = Math.Max(0.9 * FS_STR, 0.5)
             Dim k As Integer
-            If GeneralCodeModes(GeneralType).HasFS_GeoCustomRecommendations Then
+            If SoilCodeDefaults.CodeModes(GeneralType).HasFS_GeoCustomRecommendations Then
                 ' PreselectGeoRecommend is ByRef. After a selection, later calls using the same
                 ' variable skip the dialog. A preselected value must be within the bounds of
                 ' FS_GeoRecommend.
@@ -497,15 +497,15 @@ Partial Module MOD_DesignSection
                     Str1 = "Multiple recommendations for skin resistance of ground anchors."
                     Dim STR_M As String = "Design code has multiple recommendations for skin resistance of ground anchors, please select one."
 
-                    k = GeneralCodeModes(GeneralType).FS_GeoRecommend.GetUpperBound(0)
+                    k = SoilCodeDefaults.CodeModes(GeneralType).FS_GeoRecommend.GetUpperBound(0)
                     ReDim MySelStr(k)
                     For i = 0 To k
-                        MySelStr(i) = "FS.qSkin = " & Math.Round(GeneralCodeModes(GeneralType).FS_GeoRecommend(i), 3) & Space(100)
+                        MySelStr(i) = "FS.qSkin = " & Math.Round(SoilCodeDefaults.CodeModes(GeneralType).FS_GeoRecommend(i), 3) & Space(100)
                         ' Pads and cuts the label to 15 characters so the descriptions line up.
                         ' This leaves four characters for the number: 2.5 gives "FS.qSkin = 2.5 ",
                         ' and 1.375 shows as "FS.qSkin = 1.37".
                         MySelStr(i) = MySelStr(i).Substring(0, 15)
-                        MySelStr(i) = MySelStr(i) & ": " & GeneralCodeModes(GeneralType).FS_GeoDescribe(i)
+                        MySelStr(i) = MySelStr(i) & ": " & SoilCodeDefaults.CodeModes(GeneralType).FS_GeoDescribe(i)
                     Next
 
                     Dim FrmtmpX As New FRM_OptimizeSlabsSelect(MySelStr, Str1, STR_M)
@@ -513,7 +513,7 @@ Partial Module MOD_DesignSection
                     k = Math.Max(FrmtmpX.MyVAL, 0)
                     PreselectGeoRecommend = k
                 End If
-                FS_Geo = GeneralCodeModes(GeneralType).FS_GeoRecommend(k)
+                FS_Geo = SoilCodeDefaults.CodeModes(GeneralType).FS_GeoRecommend(k)
             End If
 
             If MakeAllItemsConsistentB Then

@@ -669,8 +669,8 @@ Sub GetFirstCountrySettings(ByVal CountryCase As Integer, ByRef OptModifyUnits A
 
     ' -1 skips applying a code, leaving the sections' code settings as they are.
     If SoilCase >= 0 Then
-        Dim D1 As MOD_SoilCodes.GeneralCodeMode = MOD_SoilCodes.GeneralCodeModes(SoilCase)
-        D1.PassCodeSettings(MOD_3D_Project.DesignSections, PC, MOD_SoilCodes.GeneralCodeModes(SoilCase))
+        Dim D1 As MOD_SoilCodes.GeneralCodeMode = SoilCodeDefaults.CodeModes(SoilCase)
+        D1.PassCodeSettings(MOD_3D_Project.DesignSections, PC, SoilCodeDefaults.CodeModes(SoilCase))
     End If
 
     ' -1 leaves each section's SizeStandard unchanged.

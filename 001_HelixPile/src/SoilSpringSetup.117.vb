@@ -90,14 +90,14 @@ Partial Module SoilSpringSetup
 
             If wall.SoilCode_Use And wall.UseMultipleCodes = False Then
 
-                Load_Eqarth = SoilCodeDefaults.ProjectSections(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_DriveEarth
-                SF_pf = SoilCodeDefaults.ProjectSections(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_gSTAB
-                Load_Resist = SoilCodeDefaults.ProjectSections(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_RES
-                SF_Lp = SoilCodeDefaults.ProjectSections(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_gDSTAB
-                SF_EQ = SoilCodeDefaults.ProjectSections(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_EQ
-                SF_LPfavor = SoilCodeDefaults.ProjectSections(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_LPfavor
-                SF_LV = SoilCodeDefaults.ProjectSections(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_LVfavor
-                ActiveSoilCodeCase_Temp.Factors = SoilCodeDefaults.AdditionalLoad.CloneList(SoilCodeDefaults.ProjectSections(wall.SoilCode_Index).Factors)
+                Load_Eqarth = SoilCodeDefaults.Columns(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_DriveEarth
+                SF_pf = SoilCodeDefaults.Columns(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_gSTAB
+                Load_Resist = SoilCodeDefaults.Columns(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_RES
+                SF_Lp = SoilCodeDefaults.Columns(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_gDSTAB
+                SF_EQ = SoilCodeDefaults.Columns(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_EQ
+                SF_LPfavor = SoilCodeDefaults.Columns(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_LPfavor
+                SF_LV = SoilCodeDefaults.Columns(wall.SoilCode_Index).Cases(wall.SoilCode_Case).F_LVfavor
+                ActiveSoilCodeCase_Temp.Factors = SoilCodeDefaults.AdditionalLoad.CloneList(SoilCodeDefaults.Columns(wall.SoilCode_Index).Factors)
                 UseSoilFactors = True
 
             ElseIf wall.UseMultipleCodes = True Then
@@ -128,7 +128,7 @@ Partial Module SoilSpringSetup
                 UseSoilFactors = True
                 B.Return_TempUserCode(s, 0, ActiveSoilCodeCase_Temp)
                 wall.MyXML.Add_SimpleText("Param1  Soilcode properties Apply  ")
-                wall.MyXML.Add_SimpleText(SoilCodeDefaults.ProjectSections(B.Walls(0).Stages(s).SoilCode_Index).Name & " case:" & SoilCodeDefaults.ProjectSections(B.Walls(0).Stages(s).SoilCode_Index).Cases(B.Walls(0).Stages(s).SoilCode_Case).Name)
+                wall.MyXML.Add_SimpleText(SoilCodeDefaults.Columns(B.Walls(0).Stages(s).SoilCode_Index).Name & " case:" & SoilCodeDefaults.Columns(B.Walls(0).Stages(s).SoilCode_Index).Cases(B.Walls(0).Stages(s).SoilCode_Case).Name)
             End If
 
             'This applies the soil factors- need to call again if you change the soilcode in case where it has multiple soilcodes
@@ -450,7 +450,7 @@ Partial Module SoilSpringSetup
 
                     'there is no soil code selected
                     If B.Walls(0).Stages(0).UseMultipleCodes = False AndAlso B.Supports(0).UseCustomSoilCode = True Then
-                        CircularSoilCode.Cases(0) = SoilCodeDefaults.ProjectSections(B.Supports(0).SoilCode_Index).Cases(B.Supports(0).SoilCode_Case)
+                        CircularSoilCode.Cases(0) = SoilCodeDefaults.Columns(B.Supports(0).SoilCode_Index).Cases(B.Supports(0).SoilCode_Case)
                     End If
 
                     Dim UseArchLatEff As Boolean = B.DesignOptions.UseArchingLateralEffect

@@ -77,17 +77,17 @@ Partial Module UnitConversions
                     ' does not set keeps it.
                     cFactor = BinaryResources.GetDouble(9) : suFactor = BinaryResources.GetDouble(9) : frFactor = BinaryResources.GetDouble(9) : plFactor = BinaryResources.GetDouble(9) : cohesionFactor = BinaryResources.GetDouble(9)
                     If nailFactors = False Then
-                        frFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_Fr
-                        cFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_C
-                        suFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_Su
-                        plFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_PL
+                        frFactor = SoilCodeDefaults.Columns(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_Fr
+                        cFactor = SoilCodeDefaults.Columns(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_C
+                        suFactor = SoilCodeDefaults.Columns(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_Su
+                        plFactor = SoilCodeDefaults.Columns(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_PL
                     Else
-                        frFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_FrNailM
-                        cFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_CnailM
-                        suFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_SuNailM
+                        frFactor = SoilCodeDefaults.Columns(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_FrNailM
+                        cFactor = SoilCodeDefaults.Columns(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_CnailM
+                        suFactor = SoilCodeDefaults.Columns(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_SuNailM
                         ' The PL factor is the same in both branches; the nail mode only changes
                         ' the friction, cohesion and Su factors.
-                        plFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_PL
+                        plFactor = SoilCodeDefaults.Columns(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_PL
                     End If
 
                 Else
@@ -101,15 +101,15 @@ Partial Module UnitConversions
             ' support's code case. The PL factor still comes from the stage's case.
             If useSupportCodes = True Then
                 cohesionFactor = BinaryResources.GetDouble(9)
-                plFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_PL
+                plFactor = SoilCodeDefaults.Columns(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_PL
                 If nailFactors = False Then
-                    frFactor = SoilCodeDefaults.ProjectSections(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_Fr
-                    cFactor = SoilCodeDefaults.ProjectSections(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_C
-                    suFactor = SoilCodeDefaults.ProjectSections(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_Su
+                    frFactor = SoilCodeDefaults.Columns(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_Fr
+                    cFactor = SoilCodeDefaults.Columns(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_C
+                    suFactor = SoilCodeDefaults.Columns(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_Su
                 Else
-                    frFactor = SoilCodeDefaults.ProjectSections(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_FrNailM
-                    cFactor = SoilCodeDefaults.ProjectSections(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_CnailM
-                    suFactor = SoilCodeDefaults.ProjectSections(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_SuNailM
+                    frFactor = SoilCodeDefaults.Columns(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_FrNailM
+                    cFactor = SoilCodeDefaults.Columns(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_CnailM
+                    suFactor = SoilCodeDefaults.Columns(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_SuNailM
                 End If
 
             End If
@@ -494,13 +494,13 @@ ApplyFriction:
                 ' Uses the same code case selection as SoilAt_XYZ_BASE, so both routines factor a
                 ' point the same way.
                 If soil.UseInVariation And stageSettings.SoilCode_Use And If(stageSettings.UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
-                    suFactor = SoilCodeDefaults.ProjectSections(stageSettings.SoilCode_Index).Cases(stageSettings.SoilCode_Case).F_Su
+                    suFactor = SoilCodeDefaults.Columns(stageSettings.SoilCode_Index).Cases(stageSettings.SoilCode_Case).F_Su
                 Else
                     GoTo TestFactors
                 End If
             End If
             ' Support codes override only the Su factor here.
-            If useSupportCodes Then suFactor = SoilCodeDefaults.ProjectSections(slopeSettings.SoilCode_Index).Cases(slopeSettings.SoilCode_Case).F_Su
+            If useSupportCodes Then suFactor = SoilCodeDefaults.Columns(slopeSettings.SoilCode_Index).Cases(slopeSettings.SoilCode_Case).F_Su
             ' The divisor starts at the default. Non-clay layers, and undrained-flagged modes
             ' where the layer is drained, are divided by that default.
             divisor = BinaryResources.GetDouble(9)
