@@ -97,7 +97,7 @@ Partial Module MOD_DesignSection
                 Catch ex As Exception
                     ' A failed copy leaves ST2 with at least one MultCode entry, with UseCode
                     ' True. This line is outside any Try, so an exception here leaves the method.
-                    Dim dummy = UserSoilCodes.Count - 1
+                    Dim dummy = SoilCodeDefaults.ColumnList.Count - 1
                     If ST2.MultCode.Count = 0 Then
                         ST2.MultCode.Add(New MultCodeUse With {.UseCode = True})
                     End If
@@ -105,7 +105,7 @@ Partial Module MOD_DesignSection
             Else
                 Try
                     ' If this throws, ST2 gets no default entry and the exception is dropped.
-                    Dim dummy = UserSoilCodes.Count - 1
+                    Dim dummy = SoilCodeDefaults.ColumnList.Count - 1
                     If ST2.MultCode.Count = 0 Then
                         ST2.MultCode.Add(New MultCodeUse With {.UseCode = False})
                     End If
@@ -454,18 +454,18 @@ Partial Module MOD_DesignSection
             Dim FS_STRwall As Double = 1.7
             Dim FS_STRhorizontalCompBrace As Double = 0.5
 
-            ConcreteCodeIndex = GeneralCodeModes(GeneralType).CodeIndex_Wall_CONC
-            SteelCodeIndexALL = GeneralCodeModes(GeneralType).CodeIndex_SupportALL_STEEL
-            SteelCodeIndexULT = GeneralCodeModes(GeneralType).CodeIndex_SupportULT_STEEL
-            FS_ULT = GeneralCodeModes(GeneralType).FS_ULT
+            ConcreteCodeIndex = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_Wall_CONC
+            SteelCodeIndexALL = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_SupportALL_STEEL
+            SteelCodeIndexULT = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_SupportULT_STEEL
+            FS_ULT = SoilCodeDefaults.CodeModes(GeneralType).FS_ULT
             FS_STR = SteelCodes(SteelCodeIndexALL).Rtb
 
-            j = GeneralCodeModes(GeneralType).CodeIndex_Wall_STEEL
-            FS_Geo = GeneralCodeModes(GeneralType).FS_GEO
+            j = SoilCodeDefaults.CodeModes(GeneralType).CodeIndex_Wall_STEEL
+            FS_Geo = SoilCodeDefaults.CodeModes(GeneralType).FS_GEO
 
-            FS_STRwall = GeneralCodeModes(GeneralType).FS_ULTservice
+            FS_STRwall = SoilCodeDefaults.CodeModes(GeneralType).FS_ULTservice
             '05/31/2022
-            FS_STRhorizontalCompBrace = GeneralCodeModes(GeneralType).FS_MinClassicToe
+            FS_STRhorizontalCompBrace = SoilCodeDefaults.CodeModes(GeneralType).FS_MinClassicToe
 
             ConcCodeIndex = ConcreteCodeIndex
             MySupportConcCodeALL = ConcreteCodeIndex
@@ -477,15 +477,15 @@ Partial Module MOD_DesignSection
 
             FS_STR = SteelCodes(SteelCodeIndexALL).Rtb
             FS_STRhighstrength = SteelCodes(MySupportSteelCodeALL).RtbFULT
-            If GeneralCodeModes(GeneralType).Use_CustomFSallSTRtiebacks Then
-                FS_STR = GeneralCodeModes(GeneralType).FS_TiebackSTR
-                FS_STRhighstrength = GeneralCodeModes(GeneralType).FS_TiebackSTRhighstrength
+            If SoilCodeDefaults.CodeModes(GeneralType).Use_CustomFSallSTRtiebacks Then
+                FS_STR = SoilCodeDefaults.CodeModes(GeneralType).FS_TiebackSTR
+                FS_STRhighstrength = SoilCodeDefaults.CodeModes(GeneralType).FS_TiebackSTRhighstrength
             End If
             ' The brace factor is 90 percent of the tieback factor, with a floor of 0.5. 0.6 gives
             ' 0.54, and 0.5 gives 0.5.
             FS_STRhorizontalCompBrace = Math.Max(0.9 * FS_STR, 0.5)
             Dim k As Integer
-            If GeneralCodeModes(GeneralType).HasFS_GeoCustomRecommendations Then
+            If SoilCodeDefaults.CodeModes(GeneralType).HasFS_GeoCustomRecommendations Then
                 ' PreselectGeoRecommend is ByRef. After a selection, later calls using the same
                 ' variable skip the dialog. A preselected value must be within the bounds of
                 ' FS_GeoRecommend.
@@ -497,15 +497,15 @@ Partial Module MOD_DesignSection
                     Str1 = "Multiple recommendations for skin resistance of ground anchors."
                     Dim STR_M As String = "Design code has multiple recommendations for skin resistance of ground anchors, please select one."
 
-                    k = GeneralCodeModes(GeneralType).FS_GeoRecommend.GetUpperBound(0)
+                    k = SoilCodeDefaults.CodeModes(GeneralType).FS_GeoRecommend.GetUpperBound(0)
                     ReDim MySelStr(k)
                     For i = 0 To k
-                        MySelStr(i) = "FS.qSkin = " & Math.Round(GeneralCodeModes(GeneralType).FS_GeoRecommend(i), 3) & Space(100)
+                        MySelStr(i) = "FS.qSkin = " & Math.Round(SoilCodeDefaults.CodeModes(GeneralType).FS_GeoRecommend(i), 3) & Space(100)
                         ' Pads and cuts the label to 15 characters so the descriptions line up.
                         ' This leaves four characters for the number: 2.5 gives "FS.qSkin = 2.5 ",
                         ' and 1.375 shows as "FS.qSkin = 1.37".
                         MySelStr(i) = MySelStr(i).Substring(0, 15)
-                        MySelStr(i) = MySelStr(i) & ": " & GeneralCodeModes(GeneralType).FS_GeoDescribe(i)
+                        MySelStr(i) = MySelStr(i) & ": " & SoilCodeDefaults.CodeModes(GeneralType).FS_GeoDescribe(i)
                     Next
 
                     Dim FrmtmpX As New FRM_OptimizeSlabsSelect(MySelStr, Str1, STR_M)
@@ -513,7 +513,7 @@ Partial Module MOD_DesignSection
                     k = Math.Max(FrmtmpX.MyVAL, 0)
                     PreselectGeoRecommend = k
                 End If
-                FS_Geo = GeneralCodeModes(GeneralType).FS_GeoRecommend(k)
+                FS_Geo = SoilCodeDefaults.CodeModes(GeneralType).FS_GeoRecommend(k)
             End If
 
             If MakeAllItemsConsistentB Then
@@ -536,7 +536,7 @@ Partial Module MOD_DesignSection
                             Dim jcase = Stages(i).SoilCode_Case
                             ' A soil code case with its own wall factor replaces the service
                             ' factor set just above with FS_ULT.
-                            If SoilCodes(jtype).S(jcase).UseWallFS Then Stages(i).FS_STR_Wall = FS_ULT
+                            If SoilCodeDefaults.Columns(jtype).S(jcase).UseWallFS Then Stages(i).FS_STR_Wall = FS_ULT
                         End If
 
                     Next
@@ -600,7 +600,7 @@ Partial Module MOD_DesignSection
                     Throw New Exception
                 End If
 
-                For j = 0 To SoilCodes(CodeIndex).S.Count - 1
+                For j = 0 To SoilCodeDefaults.Columns(CodeIndex).S.Count - 1
                     'create link
                     ndx = nDES + 1 + j
                     ADD_DesignSection(DS, nDES, True)
@@ -610,7 +610,7 @@ Partial Module MOD_DesignSection
                     AnalisysCodeSelection(CodeIndex, j, 6, True, False)
                     nDES = Nstill
                     ' Gives names such as "3: CodeName: CaseName".
-                    DS(ndx).Name = nDES & ": " & SoilCodes(CodeIndex).Name & ": " & SoilCodes(CodeIndex).S(j).Name
+                    DS(ndx).Name = nDES & ": " & SoilCodeDefaults.Columns(CodeIndex).Name & ": " & SoilCodeDefaults.Columns(CodeIndex).S(j).Name
                     DS(ndx).BoringIndex = DS(ndx).BoringIndex
                     DS(ndx).LinkToDesignSection = True
                     DS(ndx).LinkIndex = nDES
@@ -637,7 +637,7 @@ Partial Module MOD_DesignSection
 
                 ' In multiple-code mode, the first case of the user code must be a service case.
                 If Stages(0).UseMultipleCodes Then
-                    If Not UserSoilCodes(UserCodeIndex1).S(0).IsService Then
+                    If Not SoilCodeDefaults.ColumnList(UserCodeIndex1).S(0).IsService Then
                         Exit Function
                     End If
                 End If
@@ -668,8 +668,8 @@ Partial Module MOD_DesignSection
                 ' While a soil code is in use, the stage's own wall factor is never read. A case
                 ' without UseWallFS therefore returns 1.
                 If Stages(MyN).SoilCode_Use Then
-                    If SoilCodes(Stages(MyN).SoilCode_Index).S(Stages(MyN).SoilCode_Case).UseWallFS Then
-                        WallSafetyFactorUsed = SoilCodes(Stages(MyN).SoilCode_Index).S(Stages(MyN).SoilCode_Case).F_Wall
+                    If SoilCodeDefaults.Columns(Stages(MyN).SoilCode_Index).S(Stages(MyN).SoilCode_Case).UseWallFS Then
+                        WallSafetyFactorUsed = SoilCodeDefaults.Columns(Stages(MyN).SoilCode_Index).S(Stages(MyN).SoilCode_Case).F_Wall
                         IsUserDefined = False
                     End If
                 Else
@@ -682,13 +682,13 @@ Partial Module MOD_DesignSection
                 ' In multiple-code mode, the first case of the current user code overrides the
                 ' stage factor when it defines one.
                 Dim jj As Integer = Return_CurrentUserSoilCode()
-                If Not UserSoilCodes(jj).S(0).UseWallFS Then
+                If Not SoilCodeDefaults.ColumnList(jj).S(0).UseWallFS Then
                     If Stages(MyN).UseWallFS Then
                         WallSafetyFactorUsed = Stages(MyN).FS_STR_Wall
                         IsUserDefined = True
                     End If
                 Else
-                    WallSafetyFactorUsed = UserSoilCodes(jj).S(0).F_Wall
+                    WallSafetyFactorUsed = SoilCodeDefaults.ColumnList(jj).S(0).F_Wall
                     IsUserDefined = False
                 End If
             End If

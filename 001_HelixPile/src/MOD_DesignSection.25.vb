@@ -122,7 +122,7 @@ Partial Module MOD_DesignSection
             'water pressures
             Dim Umax As Double
             If MyDrawResults(6) Then
-                Umax = Mod_Math.Array_FindMax(RES.StressPoints(MyN).U)
+                Umax = GeometryHelpers.Array_FindMax(RES.StressPoints(MyN).U)
                 ' When no point has a positive U, the pore pressures are skipped along with their
                 ' gap, which also avoids dividing by zero.
                 If Umax > 0 Then
@@ -544,7 +544,7 @@ L0:
                 ' in use.
                 If MyST.UseMultipleCodes = True OrElse UseSlopeSearchCode = False Then
                     If MySoil.UseInVariation And MyST.SoilCode_Use And MyST.UseMultipleCodes = False Then
-                        F_Su = SoilCodes(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
+                        F_Su = SoilCodeDefaults.Columns(MyST.SoilCode_Index).S(MyST.SoilCode_Case).F_Su
                     Else
                         GoTo L2
                     End If

@@ -16,7 +16,7 @@ Partial Module MOD_DesignSection
             MyY(i) = CDbl(MyS.Pz(i))
         Next
 
-        MODgraphs.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
+        GraphDrawing2.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
     End Sub
     Public Sub DrawFillArea(ByRef g As Graphics, ByRef target As Object, MyS() As SurfaceLineModule.LabelSeries, ByRef MyG As GraphDrawing2.GraphSettings, MyI As ProjectInfoHelper.ProjectInfo2, MyXo As Integer, MyYo As Integer, MyB As BoringHelpers.Boring, ByRef DS As DesignSection, ByRef MyFont As Font)
 
@@ -57,7 +57,7 @@ Partial Module MOD_DesignSection
             Next
 
             FillDataSeries(g, target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MOD_3D_Project.Project3D.Soils(MyB.MyLayerIndex(i)).Color)
-            MODgraphs.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
+            GraphDrawing2.DrawDataSeries(target, MyXo, MyYo, DS.SurfaceSettings(0), DS.GlobalXY, MyX, MyY, [iN], MyFont)
         Next
 
     End Sub
@@ -434,8 +434,8 @@ Partial Module MOD_DesignSection
                         'Find All Soil Codes Per Case
 
                         If (CodeIndex >= 0) Then
-                            S(2, iStage_cur) = SoilCodes(CodeIndex).Name
-                            S(3, iStage_cur) = SoilCodes(CodeIndex).S(CaseIndex).Name
+                            S(2, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).Name
+                            S(3, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).S(CaseIndex).Name
                         Else
                             S(2, iStage_cur) = "Service Design"
                             S(3, iStage_cur) = "Service"
@@ -460,8 +460,8 @@ Partial Module MOD_DesignSection
                                 CaseIndex = DS(i).Stages(iStage).SoilCode_Case
                             End If
                             If (CodeIndex >= 0) Then
-                                S(2, iStage_cur) = SoilCodes(CodeIndex).Name
-                                S(3, iStage_cur) = SoilCodes(CodeIndex).S(CaseIndex).Name
+                                S(2, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).Name
+                                S(3, iStage_cur) = SoilCodeDefaults.Columns(CodeIndex).S(CaseIndex).Name
                             Else
                                 S(2, iStage_cur) = "Service Design"
                                 S(3, iStage_cur) = "Service"
@@ -541,7 +541,7 @@ Partial Module MOD_DesignSection
                     S(1, iStage_cur) = "All Stages"
 
                     If (CInt(Steel_Ignore) >= 0) Then
-                        S(2, iStage_cur) = SoilCodes(CInt(Steel_Ignore)).Name
+                        S(2, iStage_cur) = SoilCodeDefaults.Columns(CInt(Steel_Ignore)).Name
                     Else
                         S(2, iStage_cur) = "Service Design"
                         S(3, iStage_cur) = "Service"
@@ -563,7 +563,7 @@ Partial Module MOD_DesignSection
                             Steel_Ignore = (DS(i).Stages(iStage).SoilCode_Index <> 0)
                         End If
                         If (CInt(Steel_Ignore) >= 0) Then
-                            S(2, iStage_cur) = SoilCodes(CInt(Steel_Ignore)).Name
+                            S(2, iStage_cur) = SoilCodeDefaults.Columns(CInt(Steel_Ignore)).Name
                         Else
                             S(2, iStage_cur) = "Service Design"
                             S(3, iStage_cur) = "Service"
@@ -633,7 +633,7 @@ Partial Module MOD_DesignSection
             End If
 
 
-            MODgraphs.DrawTableGR(g, True, 0, tmpS.GetUpperBound(1), 0, XoT, ZoT, tmpS, False, "General Code", FontSizeT, TableWidth, MyFontTitle, MyFontCells, UseFillColorB, MyFillColor)
+            GraphDrawing2.DrawTableGR(g, True, 0, tmpS.GetUpperBound(1), 0, XoT, ZoT, tmpS, False, "General Code", FontSizeT, TableWidth, MyFontTitle, MyFontCells, UseFillColorB, MyFillColor)
 
         Catch ex As Exception
         End Try

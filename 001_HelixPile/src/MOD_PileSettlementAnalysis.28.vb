@@ -114,7 +114,7 @@ Partial Module MOD_PileSettlementAnalysis
             nIS = PY.P.GetUpperBound(0)
             ' ip is the start of the segment holding MyPpast. A negative result means the pressure
             ' is not on the curve, and the response is left unchanged.
-            ip = mod_math.Find_StartPointInX(PY.P, MyPpast)
+            ip = GeometryHelpers.Find_StartPointInX(PY.P, MyPpast)
             If (ip < 0) Then Exit Sub
             If (ip < nIS) Then
                 ' When the next point sits exactly on MyPpast, ip moves onto it so that point
@@ -255,8 +255,8 @@ Partial Module MOD_PileSettlementAnalysis
                         If tP <= 0 Then
                             Kx = 0
                         Else
-                            Dim tA As Double = MOD_Struts.PipeA(dP, tP, 6)
-                            Dim tAo As Double = MOD_Struts.PipeA(H.Dp, H.Tp, 6)
+                            Dim tA As Double = StrutFunctions.PipeA(dP, tP, 6)
+                            Dim tAo As Double = StrutFunctions.PipeA(H.Dp, H.Tp, 6)
                             ' The nominal area is scaled by the corroded-to-nominal pipe ratio, so
                             ' H.A does not need to match PipeA's formula.
                             Kx = H.A * tA / tAo

@@ -34,8 +34,8 @@ Partial Module MOD_PileSettlementAnalysis
             ' The Y-axis check reuses the X-axis routine: moments and shears are swapped so the
             ' original Myy and Vy are checked as if they were Mx and Vx. This is why McapYY below
             ' reads the McapX fields of CCYY.
-            Mod_Math.SwapValues(BMLYY(0).Mx, BMLYY(0).Myy)
-            Mod_Math.SwapValues(BMLYY(0).Vx, BMLYY(0).Vy)
+            GeometryHelpers.SwapValues(BMLYY(0).Mx, BMLYY(0).Myy)
+            GeometryHelpers.SwapValues(BMLYY(0).Vx, BMLYY(0).Vy)
             BMLYY(0).Mx = Math.Round(BMLYY(0).Mx, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
             BMLYY(0).Myy = Math.Round(BMLYY(0).Myy, MOD_3D_Project.Project3D.GeneralInfo.RoundM)
             If BMLYY(0).Vx = 0 Then BMLYY(0).Vx = 0.001
@@ -207,8 +207,8 @@ Partial Module MOD_PileSettlementAnalysis
                     t2 -= (RES.TlossSteel(MyN) / 2)
                     t2 = Math.Max(t2, 0)
                     D2 -= RES.TlossSteel(MyN)
-                    A2 = MOD_Struts.PipeA(D2, t2, 10)
-                    I2 = MOD_Struts.PipeI(D2, t2, 10)
+                    A2 = StrutFunctions.PipeA(D2, t2, 10)
+                    I2 = StrutFunctions.PipeI(D2, t2, 10)
                     ' Replacing a zero-wall diameter with B.D keeps the Sxx division below away
                     ' from a zero or negative diameter.
                     If t2 = 0 Then D2 = B.D 'Για να μην πάρει αρνητικό άπειρο.
@@ -252,13 +252,13 @@ Partial Module MOD_PileSettlementAnalysis
                         Case Else
                             Exit Sub
                     End Select
-                    B.Ixx = MOD_Struts.PipeI(B.D, B.tP, 10)
+                    B.Ixx = StrutFunctions.PipeI(B.D, B.tP, 10)
                     B.Iyy = B.Ixx
                     B.Sxx = B.Ixx / (B.D * 1 / 2)
                     B.Syy = B.Sxx
-                    B.Zxx = MOD_Struts.PipeZ(B.D, B.tP, 10)
+                    B.Zxx = StrutFunctions.PipeZ(B.D, B.tP, 10)
                     B.Zyy = B.Zxx
-                    B.A = MOD_Struts.PipeA(B.D, B.tP, 10)
+                    B.A = StrutFunctions.PipeA(B.D, B.tP, 10)
                 End If
 
             End If
@@ -348,8 +348,8 @@ Partial Module MOD_PileSettlementAnalysis
                     t2 -= (RES.TlossSteel(MyN) / 2)
                     t2 = Math.Max(t2, 0)
                     D2 -= RES.TlossSteel(MyN)
-                    A2 = MOD_Struts.PipeA(D2, t2, 10)
-                    I2 = MOD_Struts.PipeI(D2, t2, 10)
+                    A2 = StrutFunctions.PipeA(D2, t2, 10)
+                    I2 = StrutFunctions.PipeI(D2, t2, 10)
                     If t2 = 0 Then D2 = B.D 'Για να μην πάρει αρνητικό άπειρο.
                 End If
                 If OptConsiderConcrete And t2 > 0 Then
@@ -389,13 +389,13 @@ Partial Module MOD_PileSettlementAnalysis
                         Case Else
                             Exit Sub
                     End Select
-                    B.Ixx = MOD_Struts.PipeI(B.D, B.tP, 10)
+                    B.Ixx = StrutFunctions.PipeI(B.D, B.tP, 10)
                     B.Iyy = B.Ixx
                     B.Sxx = B.Ixx / (B.D * 1 / 2)
                     B.Syy = B.Sxx
-                    B.Zxx = MOD_Struts.PipeZ(B.D, B.tP, 10)
+                    B.Zxx = StrutFunctions.PipeZ(B.D, B.tP, 10)
                     B.Zyy = B.Zxx
-                    B.A = MOD_Struts.PipeA(B.D, B.tP, 10)
+                    B.A = StrutFunctions.PipeA(B.D, B.tP, 10)
                 End If
 
             End If
@@ -495,13 +495,13 @@ Partial Module MOD_PileSettlementAnalysis
                 MyXL.Add_SimpleEqual("Nominal mechanical capacity P","mech", Math.Round(TcapqF,MOD_3D_Project.Project3D.GeneralInfo.RoundF) ,MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 rTL = SC.Rtb
                 rTL= HAA.MyTB.AllSTR
-                MyXL.Add_SimpleEqual("Design stress factor "&Mod_Math.GREEK_ALPHA,"des", Math.Round(rTL,3) ," defined at helical section.")
+                MyXL.Add_SimpleEqual("Design stress factor "&GeometryHelpers.GREEK_ALPHA,"des", Math.Round(rTL,3) ," defined at helical section.")
                 ' The factor is capped at 1 so it can only reduce capacity. For example, Qy 100
                 ' and factor 0.6 give 60, which lowers an allowable of 80 to 60. Neither allowable
                 ' nor ultimate is ever raised.
                 rTL = Math.Min(rTL, 1)
                 TcapS = rTL * HA.QyMechanical
-                MyXL.Add_TwoParameterMultiply("Design mechanical capacity P","CAP.MECH.DES", Mod_Math.GREEK_ALPHA,"des","P","mech" ,Math.Round(TcapS,MOD_3D_Project.Project3D.GeneralInfo.RoundF) ,MOD_3D_Project.Project3D.GeneralInfo.UnitF)
+                MyXL.Add_TwoParameterMultiply("Design mechanical capacity P","CAP.MECH.DES", GeometryHelpers.GREEK_ALPHA,"des","P","mech" ,Math.Round(TcapS,MOD_3D_Project.Project3D.GeneralInfo.RoundF) ,MOD_3D_Project.Project3D.GeneralInfo.UnitF)
                 If  TcapS < RES.PallSTR(MyN)
                     MyXL.Add_SimpleText("Structural pile capacity controlled from mechanical strength.")
                     MyXL.Add_SimpleEqual("P","DES.STR", Math.Round(TcapS,MOD_3D_Project.Project3D.GeneralInfo.RoundF) ,MOD_3D_Project.Project3D.GeneralInfo.UnitF)

@@ -450,7 +450,7 @@ Sub ExamineTemporaryFileDirectory()
     Try
         ' Every folder below is built by plain concatenation, so TemporaryFilesDirectory must end
         ' with a backslash. CreateDirectory also creates missing parent folders.
-        SavePath = MOD_ScratchWriter.GetDeepEXDocumentsFolder() & "\" 'finds documents path ending with backslash \ (for win7)
+        SavePath = FileUtilities.GetDeepEXDocumentsFolder() & "\" 'finds documents path ending with backslash \ (for win7)
         FullpathCommon = SavePath & TemporaryFilesDirectory 'This is the main directory with files which do not contain version
         FullTemporaryFilesDirectory = FullpathCommon 'Save variable
         B_dir = FullpathCommon & B_dir 'full backup directory
@@ -511,10 +511,10 @@ Sub ExamineTemporaryFileDirectory()
         If Not My.Computer.FileSystem.DirectoryExists(S_dir) Then
             My.Computer.FileSystem.CreateDirectory(S_dir)
             ' The scratch writer gets the folder whether it was just created or already existed.
-            MOD_ScratchWriter.MyScratch.DestinationFolder = S_dir
+            FileUtilities.DefaultLog.BasePath = S_dir
             SavePath = SavePath
         Else
-            MOD_ScratchWriter.MyScratch.DestinationFolder = S_dir
+            FileUtilities.DefaultLog.BasePath = S_dir
         End If
 
         'create Lib Directory
@@ -589,7 +589,7 @@ Sub GetFirstCountrySettings(ByVal CountryCase As Integer, ByRef OptModifyUnits A
     Dim PC As Boolean = True
     'Take the following actions based on code type:
 
-    MOD_SteelBeams.ReadCanadianSteelMemberDatabase = False
+    UnitConversions.ReadCanadianSteelMemberDatabase = False
 
     'carry modifications
     Select Case CountryCase
@@ -606,7 +606,7 @@ Sub GetFirstCountrySettings(ByVal CountryCase As Integer, ByRef OptModifyUnits A
             'Canada
             SoilCase = 10
             SteelCase = 1
-            MOD_SteelBeams.ReadCanadianSteelMemberDatabase = True
+            UnitConversions.ReadCanadianSteelMemberDatabase = True
 
         Case Is = 2
             SoilCase = 0
@@ -669,8 +669,8 @@ Sub GetFirstCountrySettings(ByVal CountryCase As Integer, ByRef OptModifyUnits A
 
     ' -1 skips applying a code, leaving the sections' code settings as they are.
     If SoilCase >= 0 Then
-        Dim D1 As SoilCodeDefaults.GeneralCodeMode = MOD_SoilCodes.GeneralCodeModes(SoilCase)
-        D1.PassCodeSettings(MOD_3D_Project.DesignSections, PC, MOD_SoilCodes.GeneralCodeModes(SoilCase))
+        Dim D1 As SoilCodeDefaults.GeneralCodeMode = SoilCodeDefaults.CodeModes(SoilCase)
+        D1.PassCodeSettings(MOD_3D_Project.DesignSections, PC, SoilCodeDefaults.CodeModes(SoilCase))
     End If
 
     ' -1 leaves each section's SizeStandard unchanged.

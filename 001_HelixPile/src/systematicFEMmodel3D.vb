@@ -1,6 +1,6 @@
 Imports HelixPile.MOD_DesignSection
 Imports HelixPile.MOD_Footings
-Imports HelixPile.Mod_Math
+Imports HelixPile.GeometryHelpers
 Imports HelixPile.ModBorings
 Imports HelixPile.ModMain
 Imports HelixPile.MODSoils
@@ -194,7 +194,7 @@ Public Class systematicFEMmodel3D
 
                     ' The perimeter is rotated about the local origin by THETA, then shifted to
                     ' the footing position.
-                    If F.THETA <> 0 Then Rotate_CoordinatesMult(AreaPerim.PT, 0, 0, RAD(F.THETA))
+                    If F.THETA <> 0 Then Rotate_CoordinatesMult(AreaPerim.PT, 0, 0, ToRadians(F.THETA))
 
                     Move_Coordinates(AreaPerim.PT, F.x + F.xg, F.y + F.yg)
 
@@ -1493,13 +1493,13 @@ Public Class systematicFEMmodel3D
 
     End Sub
     Friend Sub GetResultspushover3DfemSingle(ByVal tclsavedir As String, ByRef PY() As LateralPilePushOverResult, ByRef pushdir As Integer)
-        MyScratch.WriteMSG("j.1 Read Pushover results: " & tclsavedir & "PushOver.out")
+        DefaultLog.WriteMSG("j.1 Read Pushover results: " & tclsavedir & "PushOver.out")
 
         ' Waits until the output file can be opened before reading it.
         ModMain.WaitFileToOpen(tclsavedir & "PushOverOut.out", 0.1, 1.5)
         ModMain.WaitIfFileExists(tclsavedir & "PushOverOut.out", 0.1, 1.5)
 
-        MyScratch.WriteMSG("j.1 Read pile stresses: " & tclsavedir & "stressPile.txt")
+        DefaultLog.WriteMSG("j.1 Read pile stresses: " & tclsavedir & "stressPile.txt")
         ModMain.WaitFileToOpen(tclsavedir & "stressPile" & 1 & ".txt", 0.1, 2.5)
         ModMain.WaitIfFileExists(tclsavedir & "stressPile" & 1 & ".txt", 0.1, 2.5)
 
