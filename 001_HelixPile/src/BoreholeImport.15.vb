@@ -13,43 +13,43 @@ Partial Module BoreholeImport
             Select Case sheetName.ToUpper()
 
                 Case aswh(0), aswh(3), "SPT DATA", "#SPT DATA"
-                    Return TextDecoder.GetStrVal(1)
+                    Return aswf(1)
 
                 Case aswh(1), "CPT DATA", "PCPT DATA", "#CPT DATA", "#PCPT DATA"
-                    Return TextDecoder.GetStrVal(3)
+                    Return aswf(3)
 
                 Case "BH DATA", "#BH DATA"
-                    Return TextDecoder.GetStrVal(4)
+                    Return aswf(4)
 
                 Case "PS DATA", "PSAND DATA", "#PS DATA", "#PSAND DATA"
                     Return "Pressuremeter"
 
                 Case "PB DATA", "PBORE DATA", "PSBORE DATA", "#PB DATA", "#PBORE DATA", "#PSBORE DATA"
-                    Return TextDecoder.GetStrVal(12)
+                    Return aswf(12)
 
                 Case "VST DATA", "VSTEST DATA", "VSDATA", "VANE DATA", "#VST DATA", "#VANE DATA"
-                    Return TextDecoder.GetStrVal(6)
+                    Return aswf(6)
 
                 Case "WT DATA", "WASHBORING", "WASHBORING DATA", "#WT DATA"
-                    Return TextDecoder.GetStrVal(21)
+                    Return aswf(21)
 
                 Case "V DATA", "VT DATA", "VTEST DATA", "VELOCITY DATA", "#VTEST DATA", "#VELOCITY DATA"
-                    Return TextDecoder.GetStrVal(13)
+                    Return aswf(13)
 
                 Case "PR DATA", "PLRES DATA", "PRES DATA", "#PLRES DATA",
                      "#PRES DATA"
-                    Return TextDecoder.GetStrVal(14)
+                    Return aswf(14)
 
                 Case "PT DATA", "PTP DATA", "PHEATP DATA", "PHEAT DATA", "#PHEATP DATA",
                      "#PHEAT DATA"
 
-                    Return TextDecoder.GetStrVal(15)
+                    Return aswf(15)
 
                 Case "CT DATA", "CROSSHOLE DATA", "#CROSSHOLE DATA"
-                    Return TextDecoder.GetStrVal(8)
+                    Return aswf(8)
 
                 Case "MLT DATA", "MPTEST DATA", "#MLT DATA", "#MPTEST DATA"
-                    Return TextDecoder.GetStrVal(22)
+                    Return aswf(22)
                 Case Else
                     Return ""
             End Select
@@ -58,20 +58,20 @@ Partial Module BoreholeImport
 
         Private Function GetTableNameFromHeaderIdentifier(headerId As String) As String
 
-            If headerId.StartsWith(aswh(2)) Then Return TextDecoder.GetStrVal(3)
-            If headerId.StartsWith(aswh(3)) Then Return TextDecoder.GetStrVal(4)
-            If headerId.StartsWith(aswh(4)) Then Return TextDecoder.GetStrVal(0)
-            If headerId.StartsWith(aswh(5)) Then Return TextDecoder.GetStrVal(1)
-            If headerId.StartsWith(aswh(6)) Then Return TextDecoder.GetStrVal(12)
-            If headerId.StartsWith(aswh(7)) Then Return TextDecoder.GetStrVal(6)
-            If headerId.StartsWith(aswh(8)) Then Return TextDecoder.GetStrVal(14)
-            If headerId.StartsWith(aswh(9)) Then Return TextDecoder.GetStrVal(7)
-            If headerId.StartsWith(aswh(10)) Then Return TextDecoder.GetStrVal(15)
-            If headerId.StartsWith(aswh(11)) Then Return TextDecoder.GetStrVal(13)
-            If headerId.StartsWith(aswh(12)) Then Return TextDecoder.GetStrVal(21)
-            If headerId.StartsWith(aswh(13)) Then Return TextDecoder.GetStrVal(22)
-            If headerId.StartsWith(aswh(14)) Then Return TextDecoder.GetStrVal(8)
-            If headerId.StartsWith(aswh(15)) Then Return TextDecoder.GetStrVal(9)
+            If headerId.StartsWith(aswh(2)) Then Return aswf(3)
+            If headerId.StartsWith(aswh(3)) Then Return aswf(4)
+            If headerId.StartsWith(aswh(4)) Then Return aswf(0)
+            If headerId.StartsWith(aswh(5)) Then Return aswf(1)
+            If headerId.StartsWith(aswh(6)) Then Return aswf(12)
+            If headerId.StartsWith(aswh(7)) Then Return aswf(6)
+            If headerId.StartsWith(aswh(8)) Then Return aswf(14)
+            If headerId.StartsWith(aswh(9)) Then Return aswf(7)
+            If headerId.StartsWith(aswh(10)) Then Return aswf(15)
+            If headerId.StartsWith(aswh(11)) Then Return aswf(13)
+            If headerId.StartsWith(aswh(12)) Then Return aswf(21)
+            If headerId.StartsWith(aswh(13)) Then Return aswf(22)
+            If headerId.StartsWith(aswh(14)) Then Return aswf(8)
+            If headerId.StartsWith(aswh(15)) Then Return aswf(9)
 
             Return ""
         End Function
@@ -154,15 +154,15 @@ Partial Module BoreholeImport
                         v = ""
                     End If
                     Select Case key
-                        Case TextDecoder.GetStrVal(10)
+                        Case aswf(10)
                             details.Location = v
-                        Case TextDecoder.GetStrVal(11)
+                        Case aswf(11)
                             details.Year = v
-                        Case TextDecoder.GetStrVal(23)
+                        Case aswf(23)
                             details.Remarks = v
-                        Case TextDecoder.GetStrVal(12)
+                        Case aswf(12)
                             details.Contractor = v
-                        Case TextDecoder.GetStrVal(25)
+                        Case aswf(25)
                             If details.Elevation Is Nothing Then
                                 Dim parsedValue As Double
                                 Dim depthMatch = System.Text.RegularExpressions.Regex.Match(v,
@@ -192,13 +192,13 @@ Partial Module BoreholeImport
             For Each row As Dictionary(Of String, String) In table.Rows
                 Dim record As New FieldRecord
 
-                If row.ContainsKey(TextDecoder.GetStrVal(16)) Then record.Id = row(TextDecoder.GetStrVal(16)) 'id of every bh
-                If row.ContainsKey(TextDecoder.GetStrVal(17)) Then record.Kind = row(TextDecoder.GetStrVal(17))
-                If row.ContainsKey(TextDecoder.GetStrVal(18)) Then record.Origin = row(TextDecoder.GetStrVal(18))
-                If row.ContainsKey(TextDecoder.GetStrVal(19)) Then record.Reference = row(TextDecoder.GetStrVal(19))
-                If row.ContainsKey(TextDecoder.GetStrVal(20)) Then record.Label = row(TextDecoder.GetStrVal(20))
-                If row.ContainsKey(TextDecoder.GetStrVal(21)) Then record.Method = row(TextDecoder.GetStrVal(21))
-                If row.ContainsKey(TextDecoder.GetStrVal(22)) Then record.Remarks = row(TextDecoder.GetStrVal(22)) 'remarks
+                If row.ContainsKey(aswf(16)) Then record.Id = row(aswf(16)) 'id of every bh
+                If row.ContainsKey(aswf(17)) Then record.Kind = row(aswf(17))
+                If row.ContainsKey(aswf(18)) Then record.Origin = row(aswf(18))
+                If row.ContainsKey(aswf(19)) Then record.Reference = row(aswf(19))
+                If row.ContainsKey(aswf(20)) Then record.Label = row(aswf(20))
+                If row.ContainsKey(aswf(21)) Then record.Method = row(aswf(21))
+                If row.ContainsKey(aswf(22)) Then record.Remarks = row(aswf(22)) 'remarks
 
                 If record.Id IsNot Nothing AndAlso record.Id <> "" Then
                     records.Add(record)
@@ -217,12 +217,12 @@ Partial Module BoreholeImport
             For Each row As Dictionary(Of String, String) In table.Rows
                 Dim record As New GeologyRecord
 
-                If row.ContainsKey(TextDecoder.GetStrVal(24)) Then record.Label = row(TextDecoder.GetStrVal(24))
-                If row.ContainsKey(TextDecoder.GetStrVal(26)) Then record.Stress = SafeParseDouble(row(TextDecoder.GetStrVal(26)))
-                If row.ContainsKey(TextDecoder.GetStrVal(27)) Then record.Strain = SafeParseDouble(row(TextDecoder.GetStrVal(27)))
-                If row.ContainsKey(TextDecoder.GetStrVal(5)) Then record.Method = row(TextDecoder.GetStrVal(5))
-                If row.ContainsKey(TextDecoder.GetStrVal(2)) Then record.Notes = row(TextDecoder.GetStrVal(2))
-                If row.ContainsKey(TextDecoder.GetStrVal(28)) Then record.Description = row(TextDecoder.GetStrVal(28))
+                If row.ContainsKey(aswf(24)) Then record.Label = row(aswf(24))
+                If row.ContainsKey(aswf(26)) Then record.Stress = SafeParseDouble(row(aswf(26)))
+                If row.ContainsKey(aswf(27)) Then record.Strain = SafeParseDouble(row(aswf(27)))
+                If row.ContainsKey(aswf(5)) Then record.Method = row(aswf(5))
+                If row.ContainsKey(aswf(2)) Then record.Notes = row(aswf(2))
+                If row.ContainsKey(aswf(28)) Then record.Description = row(aswf(28))
 
                 If record.Label IsNot Nothing AndAlso record.Label <> "" Then
                     records.Add(record)

@@ -10,7 +10,7 @@ Partial Public Class FRM_HelicalPileSupport
 			target.Text = "0"
 
 		ElseIf Not IsNumeric(target.Text) Then
-			Throw New Exception(TextDecoder.GetStrVal(82))
+			Throw New Exception(HelperLanguage.HelperMessage(82))
 			''Non-Numeric
 		End If
 	End Sub
@@ -33,7 +33,7 @@ Partial Public Class FRM_HelicalPileSupport
 			If XTextBox.Enabled = True Then
 				If (value < ShaftLength) Or (value > ShaftDiameter) Then
 					'' Canceled if Out of range
-					Throw New Exception(TextDecoder.GetStrVal(139) + Math.Round(ShaftLength, 3).ToString + TextDecoder.GetStrVal(174) + Math.Round(ShaftDiameter, 3).ToString)
+					Throw New Exception(HelperLanguage.HelperMessage(139) + Math.Round(ShaftLength, 3).ToString + HelperLanguage.HelperMessage(174) + Math.Round(ShaftDiameter, 3).ToString)
 				End If
 			End If
 		Catch ex As Exception
@@ -61,7 +61,7 @@ Partial Public Class FRM_HelicalPileSupport
 			If ZTextBox.Enabled = True Then
 				If (value < ThicknessValue) Or (value > PitchValue) Then
 					'' Canceled if Out of range
-					Throw New Exception(TextDecoder.GetStrVal(140) + Math.Round(ThicknessValue, 3).ToString + TextDecoder.GetStrVal(174) + Math.Round(PitchValue, 3).ToString)
+					Throw New Exception(HelperLanguage.HelperMessage(140) + Math.Round(ThicknessValue, 3).ToString + HelperLanguage.HelperMessage(174) + Math.Round(PitchValue, 3).ToString)
 				End If
 			End If
 		Catch ex As Exception
@@ -85,7 +85,7 @@ Partial Public Class FRM_HelicalPileSupport
 			If PileXTextBox.Enabled = True Then
 				If (value < ShaftLength) Or (value > ShaftDiameter) Then
 					'' Canceled if Out of range
-					Throw New Exception(TextDecoder.GetStrVal(141) + Math.Round(ShaftLength, 3).ToString + TextDecoder.GetStrVal(175) + Math.Round(ShaftDiameter, 3).ToString)
+					Throw New Exception(HelperLanguage.HelperMessage(141) + Math.Round(ShaftLength, 3).ToString + HelperLanguage.HelperMessage(175) + Math.Round(ShaftDiameter, 3).ToString)
 				End If
 			End If
 		Catch ex As Exception
@@ -106,7 +106,7 @@ Partial Public Class FRM_HelicalPileSupport
 			If PileZTextBox.Enabled = True Then
 				If (value < ThicknessValue) Or (value > PitchValue) Then
 					'' Canceled if Out of range
-					Throw New Exception(TextDecoder.GetStrVal(142) + Math.Round(ThicknessValue, 3).ToString + TextDecoder.GetStrVal(174) + Math.Round(PitchValue, 3).ToString)
+					Throw New Exception(HelperLanguage.HelperMessage(142) + Math.Round(ThicknessValue, 3).ToString + HelperLanguage.HelperMessage(174) + Math.Round(PitchValue, 3).ToString)
 				End If
 			End If
 		Catch ex As Exception
@@ -167,9 +167,9 @@ Partial Public Class FRM_HelicalPileSupport
 			Dim value As Double = sender.Text
 			''''' CHECK IF Lfree and Lexternal go under 60MM
 			Dim message As String
-			Dim title As String = UnitConversions.AppTitle + TextDecoder.GetStrVal(46)
+			Dim title As String = UnitConversions.AppTitle + HelperLanguage.HelperMessage(46)
 			If UnitConversions.StageCount = 0 Then
-				title = UnitConversions.AppTitle + TextDecoder.GetStrVal(45)
+				title = UnitConversions.AppTitle + HelperLanguage.HelperMessage(45)
 			End If
 			''MKS
 			Select Case CountryLookup.DesignSections(RowCount).d.UnitSystem
@@ -227,9 +227,9 @@ Partial Public Class FRM_HelicalPileSupport
 
 			''''' CHECK IF LExternal goes under 60MM
 			Dim message As String
-			Dim title As String = UnitConversions.AppTitle + TextDecoder.GetStrVal(62)
+			Dim title As String = UnitConversions.AppTitle + HelperLanguage.HelperMessage(62)
 			If UnitConversions.StageCount = 0 Then
-				title = UnitConversions.AppTitle + TextDecoder.GetStrVal(128)
+				title = UnitConversions.AppTitle + HelperLanguage.HelperMessage(128)
 			End If
 
 			''MKS
@@ -290,18 +290,18 @@ Partial Public Class FRM_HelicalPileSupport
 
 			''Minimum Lfix
 			Dim message As String
-			Dim title As String = UnitConversions.AppTitle + TextDecoder.GetStrVal(69)
+			Dim title As String = UnitConversions.AppTitle + HelperLanguage.HelperMessage(69)
 			If UnitConversions.StageCount = 0 Then
-				title = UnitConversions.AppTitle + TextDecoder.GetStrVal(71)
+				title = UnitConversions.AppTitle + HelperLanguage.HelperMessage(71)
 			End If
 
 			Dim minLfix As Double = Math.Round(ModMain.HelicalAnchors(Math.Max(AnchorComboBox.SelectedIndex, 1)).Return_MinFixedLength, 3)
 
 			If value < minLfix Then
-				message = TextDecoder.GetStrVal(81) + (minLfix).ToString + TextDecoder.GetStrVal(29) + MOD_3D_Project.GeneralInfo.pan + TextDecoder.GetStrVal(25)
+				message = HelperLanguage.HelperMessage(81) + (minLfix).ToString + HelperLanguage.HelperMessage(29) + MOD_3D_Project.GeneralInfo.pan + HelperLanguage.HelperMessage(25)
 
 				If UnitConversions.StageCount = 0 Then
-					message = TextDecoder.GetStrVal(119) + (minLfix).ToString + TextDecoder.GetStrVal(29) + MOD_3D_Project.GeneralInfo.pan + TextDecoder.GetStrVal(25)
+					message = HelperLanguage.HelperMessage(119) + (minLfix).ToString + HelperLanguage.HelperMessage(29) + MOD_3D_Project.GeneralInfo.pan + HelperLanguage.HelperMessage(25)
 				End If
 				MsgBox(message, MsgBoxStyle.Exclamation)
 				FixedLengthTextBox.Text = minLfix.ToString()

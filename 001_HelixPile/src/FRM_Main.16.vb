@@ -11,12 +11,12 @@ Partial Public Class FRM_Main
 
         If Not MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).IsCalculated Then
             If UnitConversions.StageCount = 1 Then
-                msgstr = AppTitle & TextDecoder.GetStrVal(98)
-                hg = TextDecoder.GetStrVal(70)
+                msgstr = AppTitle & frm_MainPilePy.Messages(98)
+                hg = frm_MainPilePy.Messages(70)
             Else
-                msgstr = AppTitle & TextDecoder.GetStrVal(99)
-                hg = TextDecoder.GetStrVal(69)
-                hg = hg & TextDecoder.GetStrVal(10)
+                msgstr = AppTitle & frm_MainPilePy.Messages(99)
+                hg = frm_MainPilePy.Messages(69)
+                hg = hg & frm_MainPilePy.Messages(10)
             End If
             MsgBox(hg, MsgBoxStyle.OkOnly, msgstr)
         Else
@@ -29,9 +29,9 @@ Partial Public Class FRM_Main
                     'check that all sections are calculated
                     For k As Integer = 0 To MOD_3D_Project.Project3D.DesignSections.GetUpperBound(0)
                         If Not MOD_3D_Project.Project3D.DesignSections(k).IsCalculated Then
-                            hg = TextDecoder.GetStrVal(70)
-                            hg = hg & TextDecoder.GetStrVal(71)
-                            MsgBox(hg, MsgBoxStyle.OkOnly, AppTitle & TextDecoder.GetStrVal(99))
+                            hg = frm_MainPilePy.Messages(70)
+                            hg = hg & frm_MainPilePy.Messages(71)
+                            MsgBox(hg, MsgBoxStyle.OkOnly, AppTitle & frm_MainPilePy.Messages(99))
                             Exit Try
                         End If
                     Next
@@ -67,7 +67,7 @@ Partial Public Class FRM_Main
                 If MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).d.UnitSystem = unit Then
 
                 Else
-                    Dim hg As MsgBoxResult = MsgBox(TextDecoder.GetStrVal(87) & TextDecoder.GetStrVal(168), MsgBoxStyle.YesNo, TextDecoder.GetStrVal(83))
+                    Dim hg As MsgBoxResult = MsgBox(frm_MainPilePy.Messages(87) & frm_MainPilePy.Messages(168), MsgBoxStyle.YesNo, frm_MainPilePy.Messages(83))
                     If Not hg = vbYes Then
                         MeasurementUnitsComboBox.SelectedIndex = MOD_3D_Project.Project3D.DesignSections(SelectedLoadCase).d.UnitSystem - 1
                         GoTo RefreshOnly
@@ -102,12 +102,12 @@ RefreshOnly:
     Private Sub RBTM_Drained_Drained_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DrainedDrainedButton.Click
         Dim nam3 As String
         If UnitConversions.StageCount = 1 Then
-            nam3 = TextDecoder.GetStrVal(125)
+            nam3 = frm_MainPilePy.Messages(125)
         Else
-            nam3 = TextDecoder.GetStrVal(147)
+            nam3 = frm_MainPilePy.Messages(147)
         End If
         DRAIN_DrainedToolStripMenuItem1_Click()
-        SecondaryDropDown.Text = SecondaryDropDown.Tag & TextDecoder.GetStrVal(99) & nam3
+        SecondaryDropDown.Text = SecondaryDropDown.Tag & frm_MainPilePy.Messages(99) & nam3
         Try
             Call refreshViews()
         Catch ex As Exception
@@ -118,12 +118,12 @@ RefreshOnly:
     Private Sub RBTM_Drained_Undrained_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DrainedUndrainedButton.Click
         Dim nam2 As String
         If UnitConversions.StageCount = 1 Then
-            nam2 = TextDecoder.GetStrVal(120)
+            nam2 = frm_MainPilePy.Messages(120)
         Else
-            nam2 = TextDecoder.GetStrVal(149)
+            nam2 = frm_MainPilePy.Messages(149)
         End If
         DRAIN_UndrainedToolStripMenuItem_Click()
-        SecondaryDropDown.Text = SecondaryDropDown.Tag & TextDecoder.GetStrVal(100) & nam2
+        SecondaryDropDown.Text = SecondaryDropDown.Tag & frm_MainPilePy.Messages(100) & nam2
         Try
             Call refreshViews()
         Catch ex As Exception
@@ -134,12 +134,12 @@ RefreshOnly:
     Private Sub RBTM_Drained_SelectUndrained_Click(ByVal a As Object, ByVal b As System.EventArgs) Handles DrainedSelectUndrainedButton.Click
         Dim ng As String
         If UnitConversions.StageCount = 1 Then
-            ng = TextDecoder.GetStrVal(124)
+            ng = frm_MainPilePy.Messages(124)
         Else
-            ng = TextDecoder.GetStrVal(150)
+            ng = frm_MainPilePy.Messages(150)
         End If
         DRAIN_SelectedUndrainedToolStripMenuItem1_Click()
-        SecondaryDropDown.Text = SecondaryDropDown.Tag & TextDecoder.GetStrVal(109) & ng
+        SecondaryDropDown.Text = SecondaryDropDown.Tag & frm_MainPilePy.Messages(109) & ng
         Try
             Call refreshViews()
         Catch ex As Exception
@@ -219,11 +219,11 @@ RefreshOnly:
             Dim name As String = MOD_3D_Project.Project3D.DesignSections(id).Name
             Dim msg, hg As String
             If UnitConversions.StageCount = 1 Then
-                hg = TextDecoder.GetStrVal(185)
-                msg = TextDecoder.GetStrVal(184)
+                hg = frm_MainPilePy.Messages(185)
+                msg = frm_MainPilePy.Messages(184)
             Else
-                hg = TextDecoder.GetStrVal(119)
-                msg = TextDecoder.GetStrVal(125)
+                hg = frm_MainPilePy.Messages(119)
+                msg = frm_MainPilePy.Messages(125)
             End If
             Dim ed As FRM_GenericInput = New FRM_GenericInput(hg, msg, Project3D.DesignSections(id).Name)
             If ed.ShowDialog = Windows.Forms.DialogResult.OK And ed.getValue <> "" Then

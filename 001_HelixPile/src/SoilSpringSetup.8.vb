@@ -89,7 +89,7 @@ Partial Module SoilSpringSetup
         Dim distBetwpeck As Integer
         AA = -1
         Dim IntIntAttiveD As Double = 1
-        ssTitle = ssTitle & ss2 & TextDecoder.GetStrVal(63002)
+        ssTitle = ssTitle & ss2 & MSG(63002)
         Call Drive_Ka(i, XC, L_R)
 
         If WaterPresFromFile = True And ExtMapValue <> 0 Then IntIntAttiveD = 1 + Math.Sin(ExtMapValue)
@@ -107,15 +107,15 @@ Partial Module SoilSpringSetup
 
         HLocal = XC.RES.EL(XC.RES.bc(i)) - XC.RES.EL(XC.RES.bb(i))
 
-        Call FEMMcl.Add_SimpleText(TextDecoder.GetStrVal(57998) & i)
+        Call FEMMcl.Add_SimpleText(MSG(57998) & i)
         If IntIntAttiveD <> 1 And WaterPresFromFile = True Then
-            Call FEMMcl.Add_TwoParameterAdd(TextDecoder.GetStrVal(61093), TextDecoder.GetStrVal(62193), TextDecoder.GetStrVal(61028), "", TextDecoder.GetStrVal(62710) & GeometryHelpers.ConfigTextSeven & TextDecoder.GetStrVal(60483), "", Math.Round(IntIntAttiveD, 3), TextDecoder.GetStrVal(58271))
+            Call FEMMcl.Add_TwoParameterAdd(MSG(61093), MSG(62193), MSG(61028), "", MSG(62710) & GeometryHelpers.ConfigTextSeven & MSG(60483), "", Math.Round(IntIntAttiveD, 3), MSG(58271))
 
         ElseIf WaterPresFromFile = False And IntIntAttiveD <> 1 Then
-            Call FEMMcl.Add_TwoParameterFractionExtended(TextDecoder.GetStrVal(62171), TextDecoder.GetStrVal(62193), TextDecoder.GetStrVal(58866), TextDecoder.GetStrVal(57483), "", TextDecoder.GetStrVal(58866), TextDecoder.GetStrVal(62588), "", Math.Round(IntIntAttiveD, 3), TextDecoder.GetStrVal(58737), Math.Round(valvesommaT, 3), 1, 1, Math.Round(valvesommap, 3))
-            Call FEMMcl.Add_SimpleText(TextDecoder.GetStrVal(58501))
+            Call FEMMcl.Add_TwoParameterFractionExtended(MSG(62171), MSG(62193), MSG(58866), MSG(57483), "", MSG(58866), MSG(62588), "", Math.Round(IntIntAttiveD, 3), MSG(58737), Math.Round(valvesommaT, 3), 1, 1, Math.Round(valvesommap, 3))
+            Call FEMMcl.Add_SimpleText(MSG(58501))
         End If
-        ssTitle = ssTitle & ss2 & TextDecoder.GetStrVal(63427)
+        ssTitle = ssTitle & ss2 & MSG(63427)
         If L_R = -1 Then
             ActivePressPeck = XC.AtRestV(XC.RES.bb(i), i)
             SBB = XC.AtRestT(XC.RES.bb(i), i) - XC.AtRestT(XC.RES.bc(i), i)
@@ -128,27 +128,27 @@ Partial Module SoilSpringSetup
             For JVaria = XC.RES.bc(i) To XC.RES.bb(i)
                 ss1 = ""
                 HEXC = XC.RES.EL(XC.RES.bc(i)) - XC.RES.EL(JVaria)
-                PressValue = Ppeck(XC.ActiveSpringsA(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & TextDecoder.GetStrVal(62480), IntIntAttiveD, ExtMapValue, False, FEMMcl, GeoIdMat, SBB, VanCod)
+                PressValue = Ppeck(XC.ActiveSpringsA(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & MSG(62480), IntIntAttiveD, ExtMapValue, False, FEMMcl, GeoIdMat, SBB, VanCod)
                 XC.ActiveSpringsA(JVaria).R(i) = PressValue
 
                 If AA <> XC.ActiveSpringsA(JVaria).SoilIndex(i) Or JVaria = XC.RES.bb(i) Or JVaria = distBetwpeck Then
-                    ssTitle = ssTitle & ss2 & TextDecoder.GetStrVal(60121) & Math.Round(XC.RES.EL(JVaria), 3) & "</ksn-narrative>"
+                    ssTitle = ssTitle & ss2 & MSG(60121) & Math.Round(XC.RES.EL(JVaria), 3) & "</ksn-narrative>"
                     ssTitle = ssTitle & ss1
                     AA = XC.ActiveSpringsA(JVaria).SoilIndex(i)
-                    Call FEMMcl.Add_SimpleText(TextDecoder.GetStrVal(60463) & Math.Round(XC.RES.EL(JVaria), 3) & GeoIdMat.Grade & TextDecoder.GetStrVal(57429) & vFrictAngle(XC.ActiveSpringsA(JVaria).SoilIndex(i)).Name)
-                    Call Ppeck(XC.ActiveSpringsA(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & TextDecoder.GetStrVal(62480), IntIntAttiveD, ExtMapValue, True, FEMMcl, GeoIdMat, SBB, VanCod)
+                    Call FEMMcl.Add_SimpleText(MSG(60463) & Math.Round(XC.RES.EL(JVaria), 3) & GeoIdMat.Grade & MSG(57429) & vFrictAngle(XC.ActiveSpringsA(JVaria).SoilIndex(i)).Name)
+                    Call Ppeck(XC.ActiveSpringsA(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & MSG(62480), IntIntAttiveD, ExtMapValue, True, FEMMcl, GeoIdMat, SBB, VanCod)
                 End If
 
                 ss1 = ""
                 If JVaria < XC.RES.bb(i) Then
-                    PressValue = Ppeck(XC.ActiveSpringsB(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & TextDecoder.GetStrVal(62480), IntIntAttiveD, ExtMapValue, False, FEMMcl, GeoIdMat, SBB, VanCod)
+                    PressValue = Ppeck(XC.ActiveSpringsB(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & MSG(62480), IntIntAttiveD, ExtMapValue, False, FEMMcl, GeoIdMat, SBB, VanCod)
                     XC.ActiveSpringsB(JVaria).R(i) = PressValue
                     If AA <> XC.ActiveSpringsB(JVaria).SoilIndex(i) Then
-                        ssTitle = ssTitle & ss2 & TextDecoder.GetStrVal(60121) & Math.Round(XC.RES.EL(JVaria), 3) & "</ksn-narrative>"
+                        ssTitle = ssTitle & ss2 & MSG(60121) & Math.Round(XC.RES.EL(JVaria), 3) & "</ksn-narrative>"
                         ssTitle = ssTitle & ss1
                         AA = XC.ActiveSpringsB(JVaria).SoilIndex(i)
-                        Call FEMMcl.Add_SimpleText(TextDecoder.GetStrVal(60463) & Math.Round(XC.RES.EL(JVaria), 3) & GeoIdMat.Grade & TextDecoder.GetStrVal(57429) & vFrictAngle(XC.ActiveSpringsB(JVaria).SoilIndex(i)).Name)
-                        Call Ppeck(XC.ActiveSpringsB(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & TextDecoder.GetStrVal(62480), IntIntAttiveD, ExtMapValue, True, FEMMcl, GeoIdMat, SBB, VanCod)
+                        Call FEMMcl.Add_SimpleText(MSG(60463) & Math.Round(XC.RES.EL(JVaria), 3) & GeoIdMat.Grade & MSG(57429) & vFrictAngle(XC.ActiveSpringsB(JVaria).SoilIndex(i)).Name)
+                        Call Ppeck(XC.ActiveSpringsB(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & MSG(62480), IntIntAttiveD, ExtMapValue, True, FEMMcl, GeoIdMat, SBB, VanCod)
 
                     End If
                 End If
@@ -181,24 +181,24 @@ Partial Module SoilSpringSetup
             For JVaria = XC.RES.bc(i) To XC.RES.bb(i)
                 HEXC = XC.RES.EL(XC.RES.bc(i)) - XC.RES.EL(JVaria)
                 ss1 = ""
-                XC.PassiveSpringsA(JVaria).R(i) = Ppeck(XC.PassiveSpringsA(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & TextDecoder.GetStrVal(62480), IntIntAttiveD, ExtMapValue, False, FEMMcl, GeoIdMat, SBB, VanCod)
+                XC.PassiveSpringsA(JVaria).R(i) = Ppeck(XC.PassiveSpringsA(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & MSG(62480), IntIntAttiveD, ExtMapValue, False, FEMMcl, GeoIdMat, SBB, VanCod)
 
                 If AA <> XC.PassiveSpringsA(JVaria).SoilIndex(i) Or JVaria = XC.RES.bb(i) Or JVaria = distBetwpeck Then
-                    ssTitle = ssTitle & ss2 & TextDecoder.GetStrVal(60121) & Math.Round(XC.RES.EL(JVaria), 3) & "</ksn-narrative>"
+                    ssTitle = ssTitle & ss2 & MSG(60121) & Math.Round(XC.RES.EL(JVaria), 3) & "</ksn-narrative>"
                     ssTitle = ssTitle & ss1
                     AA = XC.PassiveSpringsA(JVaria).SoilIndex(i)
-                    Call FEMMcl.Add_SimpleText(TextDecoder.GetStrVal(60463) & Math.Round(XC.RES.EL(JVaria), 3) & GeoIdMat.Grade & TextDecoder.GetStrVal(57429) & vFrictAngle(XC.PassiveSpringsA(JVaria).SoilIndex(i)).Name)
-                    Call Ppeck(XC.PassiveSpringsA(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & TextDecoder.GetStrVal(62480), IntIntAttiveD, ExtMapValue, True, FEMMcl, GeoIdMat, SBB, VanCod)
+                    Call FEMMcl.Add_SimpleText(MSG(60463) & Math.Round(XC.RES.EL(JVaria), 3) & GeoIdMat.Grade & MSG(57429) & vFrictAngle(XC.PassiveSpringsA(JVaria).SoilIndex(i)).Name)
+                    Call Ppeck(XC.PassiveSpringsA(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & MSG(62480), IntIntAttiveD, ExtMapValue, True, FEMMcl, GeoIdMat, SBB, VanCod)
                 End If
                 ss1 = ""
                 If JVaria < XC.RES.bb(i) Then
-                    XC.PassiveSpringsB(JVaria).R(i) = Ppeck(XC.PassiveSpringsB(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & TextDecoder.GetStrVal(62480), IntIntAttiveD, ExtMapValue, False, FEMMcl, GeoIdMat, SBB, VanCod)
+                    XC.PassiveSpringsB(JVaria).R(i) = Ppeck(XC.PassiveSpringsB(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & MSG(62480), IntIntAttiveD, ExtMapValue, False, FEMMcl, GeoIdMat, SBB, VanCod)
                     If AA <> XC.PassiveSpringsB(JVaria).SoilIndex(i) Then
-                        ssTitle = ssTitle & ss2 & TextDecoder.GetStrVal(60121) & Math.Round(XC.RES.EL(JVaria), 3) & "</ksn-narrative>"
+                        ssTitle = ssTitle & ss2 & MSG(60121) & Math.Round(XC.RES.EL(JVaria), 3) & "</ksn-narrative>"
                         ssTitle = ssTitle & ss1
                         AA = XC.PassiveSpringsB(JVaria).SoilIndex(i)
-                        Call FEMMcl.Add_SimpleText(TextDecoder.GetStrVal(60463) & Math.Round(XC.RES.EL(JVaria), 3) & GeoIdMat.Grade & TextDecoder.GetStrVal(57429) & vFrictAngle(XC.PassiveSpringsB(JVaria).SoilIndex(i)).Name)
-                        Call Ppeck(XC.PassiveSpringsB(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & TextDecoder.GetStrVal(62480), IntIntAttiveD, ExtMapValue, True, FEMMcl, GeoIdMat, SBB, VanCod)
+                        Call FEMMcl.Add_SimpleText(MSG(60463) & Math.Round(XC.RES.EL(JVaria), 3) & GeoIdMat.Grade & MSG(57429) & vFrictAngle(XC.PassiveSpringsB(JVaria).SoilIndex(i)).Name)
+                        Call Ppeck(XC.PassiveSpringsB(JVaria), i, ActivePressPeck, HEXC, HLocal, PPeck1, TotalActivePressure, PartialPressure, ss1, ss2 & MSG(62480), IntIntAttiveD, ExtMapValue, True, FEMMcl, GeoIdMat, SBB, VanCod)
                     End If
 
                     ss1 = ""

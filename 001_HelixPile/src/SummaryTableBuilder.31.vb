@@ -12,7 +12,7 @@ Partial Module SummaryTableBuilder
             If DoNotFixToCriteria = True Then
                 If vI(j).Walls(i).nvl.Type = pe.enumDiaphragmType.PanelElement Then
                     sMessage = "Redesign flag is set off for this wall element. Do you wish to turn it back on?"
-                    Dim Res As Microsoft.VisualBasic.MsgBoxResult = MsgBox(sMessage, MsgBoxStyle.YesNo, Title:=UnitConversions.AppTitle & TextDecoder.GetStrVal(738))
+                    Dim Res As Microsoft.VisualBasic.MsgBoxResult = MsgBox(sMessage, MsgBoxStyle.YesNo, Title:=UnitConversions.AppTitle & p(738))
                     If Res = 6 Then
                         Exit Sub
                     Else
@@ -21,7 +21,7 @@ Partial Module SummaryTableBuilder
                     End If
                 Else
                     sMessage = "Redesign flag is set off for this wall. Do you wish to turn it back on?"
-                    Dim Res As Microsoft.VisualBasic.MsgBoxResult = MsgBox(sMessage, MsgBoxStyle.YesNo, Title:=UnitConversions.AppTitle & TextDecoder.GetStrVal(739))
+                    Dim Res As Microsoft.VisualBasic.MsgBoxResult = MsgBox(sMessage, MsgBoxStyle.YesNo, Title:=UnitConversions.AppTitle & p(739))
                     If Res = 6 Then
                         Exit Sub
                     End If
@@ -51,8 +51,8 @@ Partial Module SummaryTableBuilder
         Dim wr2 As New SoilCodeDefaults.SoilCodeSet(0)
         Dim FS2 As Double = 1
 
-        Dim sWall As String = RETURN_WallStringSTR(vI(DetCriticalI).GetWallSection(DetCriticalS, ExgenInfo), TextDecoder.GetStrVal(12), vI(DetCriticalI).ProjectInfo.UnitSystem, vI(DetCriticalI).ProjectInfo, vI(DetCriticalI), DetCriticalS, True, ExgenInfo)
-        Dim sWall2 As String = RETURN_WallStringSTR(vI(DetCriticalI2).GetWallSection(DetCriticalS2, ExgenInfo), TextDecoder.GetStrVal(12), vI(DetCriticalI2).ProjectInfo.UnitSystem, vI(DetCriticalI2).ProjectInfo, vI(DetCriticalI2), DetCriticalS2, True, ExgenInfo)
+        Dim sWall As String = RETURN_WallStringSTR(vI(DetCriticalI).GetWallSection(DetCriticalS, ExgenInfo), p(12), vI(DetCriticalI).ProjectInfo.UnitSystem, vI(DetCriticalI).ProjectInfo, vI(DetCriticalI), DetCriticalS, True, ExgenInfo)
+        Dim sWall2 As String = RETURN_WallStringSTR(vI(DetCriticalI2).GetWallSection(DetCriticalS2, ExgenInfo), p(12), vI(DetCriticalI2).ProjectInfo.UnitSystem, vI(DetCriticalI2).ProjectInfo, vI(DetCriticalI2), DetCriticalS2, True, ExgenInfo)
 
         HasRConcrete = WallDesign.WallUsesRConcrete(vI(DetCriticalI2).GetWallSection(DetCriticalS2, ExgenInfo), UseSameCodeForAllRCWall, DetCriticalFsRC, vI(DetCriticalI2).ProjectInfo)
 
@@ -167,17 +167,17 @@ Partial Module SummaryTableBuilder
                     If ConcreteOptimized = True Then
                         Diaphragm.Copy(ExgenInfo.Walls(Diaphragmk).Diaphragm(0))
                         Diaphragm.Copy(vI(DetCriticalI2).GetWallSection(DetCriticalS2, ExgenInfo).Diaphragm(0))
-                        sWall = RETURN_WallStringSTR(vI(DetCriticalI2).GetWallSection(DetCriticalS2, ExgenInfo), TextDecoder.GetStrVal(12), vI(DetCriticalI2).ProjectInfo.UnitSystem, vI(DetCriticalI2).ProjectInfo, vI(DetCriticalI2), DetCriticalS2, False, ExgenInfo)
-                        MessageStr = TextDecoder.GetStrVal(333) & sWall2 & TextDecoder.GetStrVal(12)
-                        MessageStr &= TextDecoder.GetStrVal(699)
-                        MessageStr = MessageStr & TextDecoder.GetStrVal(12) & sWall
+                        sWall = RETURN_WallStringSTR(vI(DetCriticalI2).GetWallSection(DetCriticalS2, ExgenInfo), p(12), vI(DetCriticalI2).ProjectInfo.UnitSystem, vI(DetCriticalI2).ProjectInfo, vI(DetCriticalI2), DetCriticalS2, False, ExgenInfo)
+                        MessageStr = p(333) & sWall2 & p(12)
+                        MessageStr &= p(699)
+                        MessageStr = MessageStr & p(12) & sWall
                         If DoNotFixToCriteria = True Then
-                            MsgBox(MessageStr, , TextDecoder.GetStrVal(331))
+                            MsgBox(MessageStr, , p(331))
                         End If
                     Else
-                        MessageStr = TextDecoder.GetStrVal(340)
+                        MessageStr = p(340)
                         If DoNotFixToCriteria = True Then
-                            MsgBox(MessageStr, , TextDecoder.GetStrVal(333))
+                            MsgBox(MessageStr, , p(333))
                         End If
                         Exit Sub
                     End If
@@ -252,7 +252,7 @@ Partial Module SummaryTableBuilder
             If UnitConversions.ShowRevision Then
                 SteelUFactor = SteelDesignModule.ReportFooter
             End If
-            SSheetName = CStr(DetCriticalIP) & TextDecoder.GetStrVal(804) & CStr(DetCriticalSP)
+            SSheetName = CStr(DetCriticalIP) & p(804) & CStr(DetCriticalSP)
             Select Case ExgenInfo.Walls(li).WallType
                 Case enumWallType.SheetPile
                     Dim SheetP As SheetPileTools.SheetPileSection
@@ -281,17 +281,17 @@ Partial Module SummaryTableBuilder
 
                     If Fn = True Then
                         ExgenInfo.Walls(li).Sheet = SheetP
-                        sWall = RETURN_WallStringSTR(vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo), TextDecoder.GetStrVal(12), vI(DetCriticalIP).ProjectInfo.UnitSystem, vI(DetCriticalIP).ProjectInfo, vI(DetCriticalIP), DetCriticalSP, False, ExgenInfo)
-                        MessageStr = TextDecoder.GetStrVal(333) & sWall2 & TextDecoder.GetStrVal(12)
-                        MessageStr &= TextDecoder.GetStrVal(344)
+                        sWall = RETURN_WallStringSTR(vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo), p(12), vI(DetCriticalIP).ProjectInfo.UnitSystem, vI(DetCriticalIP).ProjectInfo, vI(DetCriticalIP), DetCriticalSP, False, ExgenInfo)
+                        MessageStr = p(333) & sWall2 & p(12)
+                        MessageStr &= p(344)
                         MessageStr &= sWall
                         If DoNotFixToCriteria = True Then
-                            MsgBox(MessageStr, , TextDecoder.GetStrVal(331))
+                            MsgBox(MessageStr, , p(331))
                         End If
                     Else
-                        MessageStr = TextDecoder.GetStrVal(340)
+                        MessageStr = p(340)
                         If DoNotFixToCriteria = True Then
-                            MsgBox(MessageStr, , TextDecoder.GetStrVal(333))
+                            MsgBox(MessageStr, , p(333))
                         End If
                     End If
                     MainOutput &= MessageStr
@@ -300,17 +300,17 @@ Partial Module SummaryTableBuilder
                     Fn = WallDesign.Redesign_Wall_TimberSheetPile(vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo), DetCriticalSV(0), DetCriticaljjV(0), DetCriticalIIV(0), DetCriticalIV(0), Lbidge.Lx, Lbidge.Lx, vI(DetCriticalIP).ConcCodeUlt, vI(DetCriticalIP).AnalysisSettings, vI(DetCriticalIP).ProjectInfo.UnitSystem, vI(DetCriticalIP), DetCriticalSP, vI(DetCriticalIP).Walls(DetCriticalSP).b, False, ExgenInfo)
 
                     If Fn = True Then
-                        sWall = RETURN_WallStringSTR(vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo), TextDecoder.GetStrVal(12), vI(DetCriticalIP).ProjectInfo.UnitSystem, vI(DetCriticalIP).ProjectInfo, vI(DetCriticalIP), DetCriticalSP, False, ExgenInfo)
-                        MessageStr = TextDecoder.GetStrVal(333) & sWall2 & TextDecoder.GetStrVal(12)
-                        MessageStr &= TextDecoder.GetStrVal(344)
+                        sWall = RETURN_WallStringSTR(vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo), p(12), vI(DetCriticalIP).ProjectInfo.UnitSystem, vI(DetCriticalIP).ProjectInfo, vI(DetCriticalIP), DetCriticalSP, False, ExgenInfo)
+                        MessageStr = p(333) & sWall2 & p(12)
+                        MessageStr &= p(344)
                         MessageStr &= sWall
                         If DoNotFixToCriteria = True Then
-                            MsgBox(MessageStr, , TextDecoder.GetStrVal(331))
+                            MsgBox(MessageStr, , p(331))
                         End If
                     Else
-                        MessageStr = TextDecoder.GetStrVal(340)
+                        MessageStr = p(340)
                         If DoNotFixToCriteria = True Then
-                            MsgBox(MessageStr, , TextDecoder.GetStrVal(333))
+                            MsgBox(MessageStr, , p(333))
                         End If
                     End If
                     MainOutput &= MessageStr
@@ -438,17 +438,17 @@ Partial Module SummaryTableBuilder
                         End Select
 
 
-                        sWall = RETURN_WallStringSTR(vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo), TextDecoder.GetStrVal(12), vI(DetCriticalIP).ProjectInfo.UnitSystem, vI(DetCriticalIP).ProjectInfo, vI(DetCriticalIP), DetCriticalSP, False, ExgenInfo)
-                        MessageStr = TextDecoder.GetStrVal(333) & sWall2 & TextDecoder.GetStrVal(12)
-                        MessageStr &= TextDecoder.GetStrVal(344)
+                        sWall = RETURN_WallStringSTR(vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo), p(12), vI(DetCriticalIP).ProjectInfo.UnitSystem, vI(DetCriticalIP).ProjectInfo, vI(DetCriticalIP), DetCriticalSP, False, ExgenInfo)
+                        MessageStr = p(333) & sWall2 & p(12)
+                        MessageStr &= p(344)
                         MessageStr &= sWall
                         If DoNotFixToCriteria = True Then
-                            MsgBox(MessageStr, , TextDecoder.GetStrVal(331))
+                            MsgBox(MessageStr, , p(331))
                         End If
                     Else
                         If DoNotFixToCriteria = True Then
-                            MessageStr = TextDecoder.GetStrVal(340)
-                            MsgBox(MessageStr, , TextDecoder.GetStrVal(333))
+                            MessageStr = p(340)
+                            MsgBox(MessageStr, , p(333))
                         End If
                     End If
                     MainOutput &= MessageStr

@@ -914,18 +914,18 @@ Module UniformSurchargeTools
             Me.IsPerm = CBool(eString)
             Position += eString.Length + 1
 
-            Index = InputString.IndexOf(TextDecoder.GetStrVal(50), Position)
+            Index = InputString.IndexOf(p.LG_anoDEFstring(50), Position)
             eString = InputString.Substring(Position, Index - Position)
             Me.Windex = CInt(eString)
             Position += eString.Length + 2
 
-            Index = InputString.IndexOf(TextDecoder.GetStrVal(50), Position)
+            Index = InputString.IndexOf(p.LG_anoDEFstring(50), Position)
             eString = InputString.Substring(Position, Index - Position)
             Dim ElementCount As Integer = CInt(eString)
             Me.MyColor = System.Drawing.Color.FromArgb(ElementCount)
             Position += eString.Length + 2
             Try
-                Index = InputString.IndexOf(TextDecoder.GetStrVal(50), Position)
+                Index = InputString.IndexOf(p.LG_anoDEFstring(50), Position)
                 eString = InputString.Substring(Position, Index - Position)
                 ElementCount = CInt(eString)
                 Position += eString.Length + 2
@@ -947,7 +947,7 @@ Module UniformSurchargeTools
                     Z(i) = CDbl(eString)
                     Position += eString.Length + 1
 
-                    Index = InputString.IndexOf(TextDecoder.GetStrVal(50), Position)
+                    Index = InputString.IndexOf(p.LG_anoDEFstring(50), Position)
                     eString = InputString.Substring(Position, Index - Position)
                     Me.LoadValues(i) = CDbl(eString)
                     Position += eString.Length + 2
@@ -966,7 +966,7 @@ Module UniformSurchargeTools
             End If
             Try
 
-                Index = InputString.IndexOf(TextDecoder.GetStrVal(50), Position)
+                Index = InputString.IndexOf(p.LG_anoDEFstring(50), Position)
                 eString = InputString.Substring(Position, Index - Position)
                 ElementCount = CInt(eString)
                 Position += eString.Length + 2
@@ -982,7 +982,7 @@ Module UniformSurchargeTools
                     Me.X(i) = CDbl(eString)
                     Position += eString.Length + 1
 
-                    Index = InputString.IndexOf(TextDecoder.GetStrVal(50), Position)
+                    Index = InputString.IndexOf(p.LG_anoDEFstring(50), Position)
                     eString = InputString.Substring(Position, Index - Position)
                     Me.Y(i) = CDbl(eString)
                     Position += eString.Length + 2
@@ -1089,31 +1089,31 @@ Module UniformSurchargeTools
                               ByVal XMLGeneralName As String, ByRef StartPIndex As String)
 
             w.WriteStartElement(XMLGeneralName) 'StartPoint
-            w.WriteAttributeString(TextDecoder.GetStrVal(57), StartPIndex)
+            w.WriteAttributeString(p.LG_anoDEFstring(57), StartPIndex)
             Dim NumberOfElements As Integer = -1
             If List IsNot Nothing Then NumberOfElements = List.GetUpperBound(0)
-            w.WriteElementString(TextDecoder.GetStrVal(15546), NumberOfElements)
+            w.WriteElementString(p.LG_anoDEFstring(15546), NumberOfElements)
             If NumberOfElements >= 0 Then
                 For i As Integer = 0 To NumberOfElements
-                    List(i).WriteToXML(w, TextDecoder.GetStrVal(15551), i)
+                    List(i).WriteToXML(w, p.LG_anoDEFstring(15551), i)
                 Next
             End If
             w.WriteEndElement()
         End Sub
         Public Sub WriteToXML(ByRef w As Xml.XmlWriter, ByRef GENNAME As String, ByRef ID As String)
             w.WriteStartElement(GENNAME) 'StartPoint
-            w.WriteAttributeString(TextDecoder.GetStrVal(37), ID)
-            w.WriteElementString(TextDecoder.GetStrVal(14393), Name)
-            XmlStore.WriteBooleanArrayToXM(w, TextDecoder.GetStrVal(15537), IsActive, TextDecoder.GetStrVal(57))
-            XmlStore.WriteDoubleArrayToXM(w, TextDecoder.GetStrVal(15544), Z, TextDecoder.GetStrVal(57))
-            XmlStore.WriteDoubleArrayToXM(w, TextDecoder.GetStrVal(15548), LoadValues, TextDecoder.GetStrVal(57))
-            XmlStore.WriteDoubleArrayToXM(w, TextDecoder.GetStrVal(15562), X, TextDecoder.GetStrVal(57))
-            XmlStore.WriteDoubleArrayToXM(w, TextDecoder.GetStrVal(15554), Y, TextDecoder.GetStrVal(57))
+            w.WriteAttributeString(p.LG_anoDEFstring(37), ID)
+            w.WriteElementString(p.LG_anoDEFstring(14393), Name)
+            XmlStore.WriteBooleanArrayToXM(w, p.LG_anoDEFstring(15537), IsActive, p.LG_anoDEFstring(57))
+            XmlStore.WriteDoubleArrayToXM(w, p.LG_anoDEFstring(15544), Z, p.LG_anoDEFstring(57))
+            XmlStore.WriteDoubleArrayToXM(w, p.LG_anoDEFstring(15548), LoadValues, p.LG_anoDEFstring(57))
+            XmlStore.WriteDoubleArrayToXM(w, p.LG_anoDEFstring(15562), X, p.LG_anoDEFstring(57))
+            XmlStore.WriteDoubleArrayToXM(w, p.LG_anoDEFstring(15554), Y, p.LG_anoDEFstring(57))
 
-            w.WriteElementString(TextDecoder.GetStrVal(15536), CStr(IsPerm))
+            w.WriteElementString(p.LG_anoDEFstring(15536), CStr(IsPerm))
 
-            w.WriteElementString(TextDecoder.GetStrVal(15560), CStr(MyColor.ToArgb))
-            w.WriteElementString(TextDecoder.GetStrVal(14342), CStr(Windex))
+            w.WriteElementString(p.LG_anoDEFstring(15560), CStr(MyColor.ToArgb))
+            w.WriteElementString(p.LG_anoDEFstring(14342), CStr(Windex))
             w.WriteEndElement()
         End Sub
 
@@ -1124,18 +1124,18 @@ Module UniformSurchargeTools
             For Each oNode As Xml.XmlNode In defList
                 Dim sValmfsdName As String = oNode.LocalName
                 Select Case sValmfsdName
-                    Case TextDecoder.GetStrVal(54)
+                    Case p.LG_anoDEFstring(54)
                         Dim count_ As Integer = CInt(oNode.InnerText) 'number of values
                         If count_ >= 0 Then
                             ReDim ListofUniformALSurcharges(count_)
                         End If
-                    Case TextDecoder.GetStrVal(62)
+                    Case p.LG_anoDEFstring(62)
                         SURnum += 1
                         ListofUniformALSurcharges(SURnum) = New UniformSurcharge()
 
                         ListofUniformALSurcharges(SURnum).ReadXML(oNode.ChildNodes)
                         If ListofUniformALSurcharges(SURnum).Name = "" Then
-                            ListofUniformALSurcharges(SURnum).Name = TextDecoder.GetStrVal(20959) & CStr(SURnum)
+                            ListofUniformALSurcharges(SURnum).Name = p.LG_anoDEFstring(20959) & CStr(SURnum)
                         End If
                 End Select
             Next
@@ -1144,23 +1144,23 @@ Module UniformSurchargeTools
             For Each oNode As Xml.XmlNode In defList
                 Dim sVaLue As String = oNode.LocalName
                 Select Case sVaLue
-                    Case TextDecoder.GetStrVal(37)
+                    Case p.LG_anoDEFstring(37)
                         Me.Name = oNode.InnerText
-                    Case TextDecoder.GetStrVal(15537)
+                    Case p.LG_anoDEFstring(15537)
                         XmlStore.ReadBooleanArrayFromXML(oNode, Me.IsActive)
-                    Case TextDecoder.GetStrVal(15544)
+                    Case p.LG_anoDEFstring(15544)
                         XmlStore.ReadDoubleArrayFromXML(oNode, Me.Z)
-                    Case TextDecoder.GetStrVal(15548)
+                    Case p.LG_anoDEFstring(15548)
                         XmlStore.ReadDoubleArrayFromXML(oNode, Me.LoadValues)
-                    Case TextDecoder.GetStrVal(15562)
+                    Case p.LG_anoDEFstring(15562)
                         XmlStore.ReadDoubleArrayFromXML(oNode, Me.X)
-                    Case TextDecoder.GetStrVal(15554)
+                    Case p.LG_anoDEFstring(15554)
                         XmlStore.ReadDoubleArrayFromXML(oNode, Me.Y)
-                    Case TextDecoder.GetStrVal(15536)
+                    Case p.LG_anoDEFstring(15536)
                         Me.IsPerm = CBool(oNode.InnerText)
-                    Case TextDecoder.GetStrVal(15560)
+                    Case p.LG_anoDEFstring(15560)
                         Me.MyColor = System.Drawing.Color.FromArgb(CInt(oNode.InnerText))
-                    Case TextDecoder.GetStrVal(14342)
+                    Case p.LG_anoDEFstring(14342)
                         Me.Windex = CInt(oNode.InnerText)
 
                 End Select
