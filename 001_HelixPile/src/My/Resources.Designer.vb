@@ -1,9 +1,10 @@
 ' The program's own resource strings (My.Resources): typed properties over the .resx files in My/,
 ' which the build embeds. Resources.resx holds the strings named My.Resources.X; Messages, DatabaseStringsDU,
 ' Language, Queries, Strings and Language_Resource_Manager are the program's other string tables.
-' Their texts are not in the files: a display text is the resource's own name; where the code needs a
+' Where the files give no text, a display text is the resource's own name; where the code needs a
 ' value to work (an XML element it reads back, a separator, a key code, a file name, a SQL query), the
-' .resx holds the plainest one that the code's use asks for.
+' .resx holds the plainest one that the code's use asks for. HelixPile.Resources, at the end, gives the
+' same strings to the code that names them as Resources.X.
 Namespace My.Resources
 
     ''' <summary>The strings of My/Resources.resx, read from the assembly.</summary>
@@ -711,6 +712,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property [Resources]() As String
+            Get
+                Return ResourceManager.GetString("Resources", Culture)
+            End Get
+        End Property
+
         Friend ReadOnly Property [Rez1]() As String
             Get
                 Return ResourceManager.GetString("Rez1", Culture)
@@ -1149,6 +1156,174 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property [UnbracedLengths_Msg1]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg1", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg1b]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg1b", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg1c]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg1c", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg1d]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg1d", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg1e]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg1e", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg1f]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg1f", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg1g]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg1g", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg1i]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg1i", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg2]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg2", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg2a]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg2a", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg2b]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg2b", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg2c]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg2c", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg2d]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg2d", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg2e]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg2e", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg2f]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg2f", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg2g]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg2g", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg3]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg3", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg4]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg4", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg4a]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg4a", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg4b]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg4b", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg4c]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg4c", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg4d]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg4d", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg4e]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg4e", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg5]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg5", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg6]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg6", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg7]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg7", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg8]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg8", Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property [UnbracedLengths_Msg9]() As String
+            Get
+                Return ResourceManager.GetString("UnbracedLengths_Msg9", Culture)
+            End Get
+        End Property
+
         Friend ReadOnly Property [ValNotNumeric]() As String
             Get
                 Return ResourceManager.GetString("ValNotNumeric", Culture)
@@ -1548,3 +1723,176 @@ Namespace My.Resources
     End Class
 
 End Namespace
+
+''' <summary>The project strings that code names as Resources.X without My: the same entries of My/Resources.resx.</summary>
+Friend Class Resources
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg1]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg1
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg1b]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg1b
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg1c]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg1c
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg1d]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg1d
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg1e]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg1e
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg1f]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg1f
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg1g]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg1g
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg1i]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg1i
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg2]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg2
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg2a]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg2a
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg2b]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg2b
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg2c]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg2c
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg2d]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg2d
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg2e]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg2e
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg2f]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg2f
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg2g]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg2g
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg3]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg3
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg4]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg4
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg4a]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg4a
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg4b]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg4b
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg4c]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg4c
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg4d]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg4d
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg4e]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg4e
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg5]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg5
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg6]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg6
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg7]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg7
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg8]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg8
+        End Get
+    End Property
+
+    Friend Shared ReadOnly Property [UnbracedLengths_Msg9]() As String
+        Get
+            Return My.Resources.Resources.UnbracedLengths_Msg9
+        End Get
+    End Property
+
+End Class
