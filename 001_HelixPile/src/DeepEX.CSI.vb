@@ -135,7 +135,7 @@ Partial Module ShearDesign
                 report.Formulas.Add(TextDecoder.Decode("", 62773))
                 report.Formulas.Add(TextDecoder.Decode("", 60884) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2847)) & TextDecoder.Decode("", 57846))
                 report.Formulas.Add(TextDecoder.Decode("", 60439))
-                Beams_Calculate_As_req(beam, BinaryResources.GetInt(1), beam.TopRebarData, TopRebarSpec, project, code, detailed, report)
+                Beams_Calculate_As_req(beam, BinaryResources.GetInt(1), beam.TopSections, TopRebarSpec, project, code, detailed, report)
 
                 MidRebarSpec = TextDecoder.Decode("", 59243)
                 MidRebarSpec &= TextDecoder.Decode("", 62358)
@@ -144,7 +144,7 @@ Partial Module ShearDesign
                 report.Formulas.Add(TextDecoder.Decode("", 62773))
                 report.Formulas.Add(TextDecoder.Decode("", 60884) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2848)) & TextDecoder.Decode("", 57846))
                 report.Formulas.Add(TextDecoder.Decode("", 60439))
-                Beams_Calculate_As_req(beam, BinaryResources.GetInt(3), beam.MidRebarData, MidRebarSpec, project, code, detailed, report)
+                Beams_Calculate_As_req(beam, BinaryResources.GetInt(3), beam.MidSections, MidRebarSpec, project, code, detailed, report)
 
                 BottomRebarSpec = TextDecoder.Decode("", 59243)
                 BottomRebarSpec &= TextDecoder.Decode("", 60728)
@@ -153,7 +153,7 @@ Partial Module ShearDesign
                 report.Formulas.Add(TextDecoder.Decode("", 62773))
                 report.Formulas.Add(TextDecoder.Decode("", 60884) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2849)) & TextDecoder.Decode("", 57846))
                 report.Formulas.Add(TextDecoder.Decode("", 60096))
-                Beams_Calculate_As_req(beam, BinaryResources.GetInt(0), beam.BottomRebarData, BottomRebarSpec, project, code, detailed, report)
+                Beams_Calculate_As_req(beam, BinaryResources.GetInt(0), beam.BottomSections, BottomRebarSpec, project, code, detailed, report)
 
                 Find_maximum_minimum_Rebar_diameter(beam)
                 pass_reinf_to_compressed_section(beam)

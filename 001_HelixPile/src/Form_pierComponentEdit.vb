@@ -45,8 +45,8 @@ Partial Class Form_pierComponentEdit
     End Sub
 
     Private Sub BTN_editCommonFoundation_Click(sender As Object, e As EventArgs) Handles BTN_editCommonFoundation.Click
-        Dim frm As FRM_Footing
-        frm = New FRM_Footing(1, piercomponentsTemp(LSB_piercomponents.SelectedIndex).commonfoundation, Project3D.DesignSections(nDesignSection).MyInfo.UnitSystem, Project3D.DesignSections(nDesignSection).StageCur, False, -1, -1, -1, nDesignSection)
+        Dim frm As FootingDesignForm
+        frm = New FootingDesignForm(1, piercomponentsTemp(LSB_piercomponents.SelectedIndex).commonfoundation, Project3D.DesignSections(nDesignSection).MyInfo.UnitSystem, Project3D.DesignSections(nDesignSection).StageCur, False, -1, -1, -1, nDesignSection)
 
     End Sub
 
@@ -101,8 +101,8 @@ Partial Class Form_pierComponentEdit
                 frm = New Form_pierEdit(piercomponentsTemp(LSB_piercomponents.SelectedIndex).Bents(e.RowIndex))
                 frm.ShowDialog()
             ElseIf e.ColumnIndex = 2 Then
-                Dim frm As FRM_Footing
-                frm = New FRM_Footing(1, piercomponentsTemp(LSB_piercomponents.SelectedIndex).Bentfoundations(e.RowIndex), Project3D.DesignSections(nDesignSection).MyInfo.UnitSystem, Project3D.DesignSections(nDesignSection).StageCur, False, -1, -1, -1, nDesignSection)
+                Dim frm As FootingDesignForm
+                frm = New FootingDesignForm(1, piercomponentsTemp(LSB_piercomponents.SelectedIndex).Bentfoundations(e.RowIndex), Project3D.DesignSections(nDesignSection).MyInfo.UnitSystem, Project3D.DesignSections(nDesignSection).StageCur, False, -1, -1, -1, nDesignSection)
             End If
         End If
     End Sub

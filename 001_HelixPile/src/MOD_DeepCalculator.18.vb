@@ -153,9 +153,9 @@ Partial Module MOD_DeepCalculator
 
                 Dim sidePointIndex, firstIndex As Integer
                 Dim xVertical, zVertical As Double
-                Dim NODE3A As Mod_Math.NODE
+                Dim NODE3A As New NodeTools.Node(False)
                 Dim Vpath() As GraphDrawing2.DataPoint
-                Dim SI As List(Of Mod_Math.NODE)
+                Dim SI As List(Of NodeTools.Node)
                 Dim iP As Integer
                 ' The walk goes from the lowest wall projection upward. Each path point loads the
                 ' wall between its own projection and the previous one.

@@ -33,7 +33,7 @@ Partial Module ShearDesign
                 End If
                 For beamIdx = BinaryResources.GetInt(1) To lastBeam
                     For nodeBeamIdx = BinaryResources.GetInt(1) To lastNodeBeam
-                        If SectionModule.ConcreteGrades(jointIndex).odo(nodeBeamIdx).a = SectionModule.BarSizes(beamIdx).b Then
+                        If SectionModule.ConcreteGrades(jointIndex).odo(nodeBeamIdx).a = SectionModule.BarSizes(beamIdx).Grade Then
                             lastStored += BinaryResources.GetInt(0)
                             'store the angles of each top or bot beam
                             ReDim Preserve mrdBot(lastStored + BinaryResources.GetInt(0) - 1)
@@ -42,9 +42,9 @@ Partial Module ShearDesign
                             Calc_MRDtop_MRDbot_for_each_beam(SectionModule.BarSizes(beamIdx), jointIndex, mrdTop(lastStored), mrdBot(lastStored), resistanceOption)
                             mrdTop(lastStored) = Math.Round(mrdTop(lastStored), BinaryResources.GetInt(2))
                             mrdBot(lastStored) = Math.Round(mrdBot(lastStored), BinaryResources.GetInt(2))
-                            beamAngles(lastStored) = GeometryHelpers.FindAnglefromX(SectionModule.BarSizes(beamIdx).h.X, SectionModule.BarSizes(beamIdx).h.Y, SectionModule.BarSizes(beamIdx).g.X, SectionModule.BarSizes(beamIdx).g.Y)
+                            beamAngles(lastStored) = GeometryHelpers.FindAnglefromX(SectionModule.BarSizes(beamIdx).StartNode.X, SectionModule.BarSizes(beamIdx).StartNode.Y, SectionModule.BarSizes(beamIdx).EndNode.X, SectionModule.BarSizes(beamIdx).EndNode.Y)
                             If ShearDesign.IsActive Then
-                                report.Formulas.Add(TextDecoder.Decode("", 61830) & SectionModule.BarSizes(beamIdx).odi & " (Up/Down beam")
+                                report.Formulas.Add(TextDecoder.Decode("", 61830) & SectionModule.BarSizes(beamIdx).Label & " (Up/Down beam")
                                 report.Formulas.Add("MRdtop= " & mrdTop(lastStored) & " MDtop (Nm)=  " & projectInfo.Packaging & TextDecoder.Decode("", 58488))
                                 report.Formulas.Add("MRdbot= " & mrdBot(lastStored) & " MDtop (Nm)=  " & projectInfo.Packaging & TextDecoder.Decode("", 58488))
                             End If
@@ -57,24 +57,24 @@ Partial Module ShearDesign
                 ReDim myyEnd(BinaryResources.GetInt(IndexSixteen) - 1)
                 For frameIdx = BinaryResources.GetInt(1) To lastFrame
                     For nodeFrameIdx = BinaryResources.GetInt(1) To lastNodeFrame
-                        If SectionModule.ConcreteGrades(jointIndex).b(nodeFrameIdx).a = SectionModule.BarSizesMetric(frameIdx).b Then
+                        If SectionModule.ConcreteGrades(jointIndex).b(nodeFrameIdx).a = SectionModule.BarSizesMetric(frameIdx).Grade Then
                             If SectionModule.BarSizesMetric(frameIdx).Node_index1 = jointIndex Then
-                                nStart = SectionModule.BarSizesMetric(frameIdx).k(BinaryResources.GetInt(1)).N
+                                nStart = SectionModule.BarSizesMetric(frameIdx).TopLoads(BinaryResources.GetInt(1)).N
                                 'find action for each combination on top joint and store it in the proper order
-                                mxxStart(BinaryResources.GetInt(1)) = SectionModule.BarSizesMetric(frameIdx).k(BinaryResources.GetInt(1)).Mxx
-                                myyStart(BinaryResources.GetInt(1)) = SectionModule.BarSizesMetric(frameIdx).k(BinaryResources.GetInt(1)).Myy
-                                fydTop = Return_Fyd(concreteCode, SectionModule.BarSizesMetric(frameIdx).c(BinaryResources.GetInt(1)), concreteCode.gSteel, projectInfo)
-                                fcTop = SectionModule.BarSizesMetric(frameIdx).c(BinaryResources.GetInt(1)).ConcreteStrength
-                                fyTop = SectionModule.BarSizesMetric(frameIdx).c(BinaryResources.GetInt(1)).SteelYieldStrength
-                                fcdTop = Return_Fcd(SectionModule.BarSizesMetric(frameIdx).c(BinaryResources.GetInt(1)), concreteCode.gConc, concreteCode.TensionStrength, concreteCode.ShearLimit)
+                                mxxStart(BinaryResources.GetInt(1)) = SectionModule.BarSizesMetric(frameIdx).TopLoads(BinaryResources.GetInt(1)).Mxx
+                                myyStart(BinaryResources.GetInt(1)) = SectionModule.BarSizesMetric(frameIdx).TopLoads(BinaryResources.GetInt(1)).Myy
+                                fydTop = Return_Fyd(concreteCode, SectionModule.BarSizesMetric(frameIdx).ConcreteSections(BinaryResources.GetInt(1)), concreteCode.gSteel, projectInfo)
+                                fcTop = SectionModule.BarSizesMetric(frameIdx).ConcreteSections(BinaryResources.GetInt(1)).ConcreteStrength
+                                fyTop = SectionModule.BarSizesMetric(frameIdx).ConcreteSections(BinaryResources.GetInt(1)).SteelYieldStrength
+                                fcdTop = Return_Fcd(SectionModule.BarSizesMetric(frameIdx).ConcreteSections(BinaryResources.GetInt(1)), concreteCode.gConc, concreteCode.TensionStrength, concreteCode.ShearLimit)
                             ElseIf SectionModule.BarSizesMetric(frameIdx).Node_index2 = jointIndex Then
-                                nEnd = SectionModule.BarSizesMetric(frameIdx).k(BinaryResources.GetInt(0)).N
-                                mxxEnd(BinaryResources.GetInt(1)) = SectionModule.BarSizesMetric(frameIdx).k(BinaryResources.GetInt(0)).Mxx
-                                myyEnd(BinaryResources.GetInt(1)) = SectionModule.BarSizesMetric(frameIdx).k(BinaryResources.GetInt(0)).Myy
-                                fydBot = Return_Fyd(concreteCode, SectionModule.BarSizesMetric(frameIdx).c(BinaryResources.GetInt(1)), concreteCode.gSteel, projectInfo)
-                                fcBot = SectionModule.BarSizesMetric(frameIdx).c(BinaryResources.GetInt(1)).ConcreteStrength
-                                fyBot = SectionModule.BarSizesMetric(frameIdx).c(BinaryResources.GetInt(1)).SteelYieldStrength
-                                fcdBot = Return_Fcd(SectionModule.BarSizesMetric(frameIdx).c(BinaryResources.GetInt(1)), concreteCode.gConc, concreteCode.TensionStrength, concreteCode.ShearLimit)
+                                nEnd = SectionModule.BarSizesMetric(frameIdx).TopLoads(BinaryResources.GetInt(0)).N
+                                mxxEnd(BinaryResources.GetInt(1)) = SectionModule.BarSizesMetric(frameIdx).TopLoads(BinaryResources.GetInt(0)).Mxx
+                                myyEnd(BinaryResources.GetInt(1)) = SectionModule.BarSizesMetric(frameIdx).TopLoads(BinaryResources.GetInt(0)).Myy
+                                fydBot = Return_Fyd(concreteCode, SectionModule.BarSizesMetric(frameIdx).ConcreteSections(BinaryResources.GetInt(1)), concreteCode.gSteel, projectInfo)
+                                fcBot = SectionModule.BarSizesMetric(frameIdx).ConcreteSections(BinaryResources.GetInt(1)).ConcreteStrength
+                                fyBot = SectionModule.BarSizesMetric(frameIdx).ConcreteSections(BinaryResources.GetInt(1)).SteelYieldStrength
+                                fcdBot = Return_Fcd(SectionModule.BarSizesMetric(frameIdx).ConcreteSections(BinaryResources.GetInt(1)), concreteCode.gConc, concreteCode.TensionStrength, concreteCode.ShearLimit)
                             End If
                         End If
                     Next
@@ -93,16 +93,16 @@ Partial Module ShearDesign
                 maxTopMoment = BinaryResources.GetDouble(3) : maxBottomMoment = BinaryResources.GetDouble(3)
                 For frameIdx = BinaryResources.GetInt(1) To lastFrame
                     For nodeFrameIdx = BinaryResources.GetInt(1) To lastNodeFrame
-                        If SectionModule.ConcreteGrades(jointIndex).b(nodeFrameIdx).a = SectionModule.BarSizesMetric(frameIdx).b Then
+                        If SectionModule.ConcreteGrades(jointIndex).b(nodeFrameIdx).a = SectionModule.BarSizesMetric(frameIdx).Grade Then
                             If SectionModule.BarSizesMetric(frameIdx).Node_index1 = jointIndex Then
                                 Dim lastTopCombo As Integer = omegaTop.GetUpperBound(BinaryResources.GetInt(1))
                                 If ShearDesign.IsActive Then
                                     report.Formulas.Add(TextDecoder.Decode("", 59002))
-                                    report.Formulas.Add(TextDecoder.Decode("", 61830) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2952)) & SectionModule.BarSizesMetric(frameIdx).odi & TextDecoder.Decode("", 58488))
+                                    report.Formulas.Add(TextDecoder.Decode("", 61830) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2952)) & SectionModule.BarSizesMetric(frameIdx).Label & TextDecoder.Decode("", 58488))
                                     report.Formulas.Add(TextDecoder.Decode("", 59002))
                                 End If
                                 'Subroutine for Up beams starting from here
-                                Calculate_omega_for_top_and_bot_all_combinations(SectionModule.BarSizesMetric(frameIdx).c(BinaryResources.GetInt(1)), omegaTop, mxxStart, myyStart, nEnd, omegaOption, fydTop, fcTop, fyTop, fcdTop, report, SectionModule.BarSizesMetric(frameIdx).am, projectInfo)
+                                Calculate_omega_for_top_and_bot_all_combinations(SectionModule.BarSizesMetric(frameIdx).ConcreteSections(BinaryResources.GetInt(1)), omegaTop, mxxStart, myyStart, nEnd, omegaOption, fydTop, fcTop, fyTop, fcdTop, report, SectionModule.BarSizesMetric(frameIdx).LayoutType, projectInfo)
                                 For comboIdx = BinaryResources.GetInt(1) To lastTopCombo
                                     'Use next for correcting..debugging
                                     If ShearDesign.IsActive Then
@@ -123,10 +123,10 @@ Partial Module ShearDesign
                                 'Subroutine for Up beams eending here
                                 Dim lastBotCombo As Integer = omegaBot.GetUpperBound(BinaryResources.GetInt(1))
                                 If ShearDesign.IsActive Then
-                                    report.Formulas.Add(TextDecoder.Decode("", 61830) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2952)) & SectionModule.BarSizesMetric(frameIdx).odi & TextDecoder.Decode("", 58488))
+                                    report.Formulas.Add(TextDecoder.Decode("", 61830) & ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(2952)) & SectionModule.BarSizesMetric(frameIdx).Label & TextDecoder.Decode("", 58488))
                                 End If
                                 'Subroutine for bot beams starting here
-                                Calculate_omega_for_top_and_bot_all_combinations(SectionModule.BarSizesMetric(frameIdx).c(BinaryResources.GetInt(0)), omegaBot, mxxEnd, myyEnd, nStart, omegaOption, fydBot, fcBot, fyBot, fcdBot, report, BinaryResources.GetInt(0), projectInfo)
+                                Calculate_omega_for_top_and_bot_all_combinations(SectionModule.BarSizesMetric(frameIdx).ConcreteSections(BinaryResources.GetInt(0)), omegaBot, mxxEnd, myyEnd, nStart, omegaOption, fydBot, fcBot, fyBot, fcdBot, report, BinaryResources.GetInt(0), projectInfo)
                                 For comboIdx = BinaryResources.GetInt(1) To lastBotCombo
                                     If ShearDesign.IsActive Then
                                         Select Case comboIdx

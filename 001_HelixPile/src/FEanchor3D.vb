@@ -1,0 +1,2 @@
+Public Class FEanchor3D
+End Class

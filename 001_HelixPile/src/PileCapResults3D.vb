@@ -1,0 +1,2 @@
+Public Class PileCapResults3D
+End Class

@@ -1,0 +1,6 @@
+Partial Module PileOptimizer
+
+    Public Class OptimizationSettings
+    End Class
+
+End Module

@@ -1,0 +1,6 @@
+Partial Module SectionGeometry2
+
+    Public Class CrossSectionLine
+    End Class
+
+End Module

@@ -1,0 +1,6 @@
+Partial Module StatusData
+
+    Public Class StatusSummary
+    End Class
+
+End Module

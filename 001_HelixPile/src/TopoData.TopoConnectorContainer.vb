@@ -1,0 +1,6 @@
+Partial Module TopoData
+
+    Public Class TopoConnectorContainer
+    End Class
+
+End Module
