@@ -40,8 +40,8 @@ Partial Module SectionXmlHelper
         'sections and forces
         Public ConcreteSections() As SectionModule.ConcreteSection
         Public DetailedSections() As SectionAnalysis.SectionState
-        Public TopLoads() As ElementForces
-        Public BottomLoads() As ElementForces
+        Public TopLoads As New List(Of ElementForces)       'forces at the stations (0 to 3) along the element
+        Public BottomLoads As New List(Of ElementForces)
         Public LoadCaseM As ElementForces
         Public LoadCaseN As ElementForces
         Public LoadCaseO As ElementForces
@@ -89,11 +89,9 @@ Partial Module SectionXmlHelper
             For i As Integer = 0 To 3
                 ConcreteSections(i) = New SectionModule.ConcreteSection(If(ElementType = 1, 0, 1))
             Next
-            ReDim TopLoads(3)
-            ReDim BottomLoads(3)
             For i As Integer = 0 To 3
-                TopLoads(i) = New ElementForces()
-                BottomLoads(i) = New ElementForces()
+                TopLoads.Add(New ElementForces())
+                BottomLoads.Add(New ElementForces())
             Next
             LoadCaseM = New ElementForces() : LoadCaseN = New ElementForces() : LoadCaseO = New ElementForces()
             LoadCaseP = New ElementForces() : LoadCaseQ = New ElementForces() : LoadCaseR = New ElementForces()
@@ -129,11 +127,11 @@ Partial Module SectionXmlHelper
             Return c
         End Function
 
-        Private Shared Function CloneForces(ByRef f() As ElementForces) As ElementForces()
+        Private Shared Function CloneForces(ByRef f As List(Of ElementForces)) As List(Of ElementForces)
             If f Is Nothing Then Return Nothing
-            Dim r(f.GetUpperBound(0)) As ElementForces
-            For i As Integer = 0 To f.GetUpperBound(0)
-                If f(i) IsNot Nothing Then r(i) = f(i).Clone()
+            Dim r As New List(Of ElementForces)
+            For Each item In f
+                r.Add(If(item Is Nothing, Nothing, item.Clone()))
             Next
             Return r
         End Function
@@ -145,11 +143,11 @@ Partial Module SectionXmlHelper
             Lcrit_Start *= U.L : Lcrit_End *= U.L
             SpacingValue *= U.L
             If DoRound Then
-                Length = Math.Round(Length, U.RoundDigits)
-                L_first_bar_Start = Math.Round(L_first_bar_Start, U.RoundDigits) : L_first_bar_End = Math.Round(L_first_bar_End, U.RoundDigits)
-                L_offser_Start = Math.Round(L_offser_Start, U.RoundDigits) : L_offset_End = Math.Round(L_offset_End, U.RoundDigits)
-                Lcrit_Start = Math.Round(Lcrit_Start, U.RoundDigits) : Lcrit_End = Math.Round(Lcrit_End, U.RoundDigits)
-                SpacingValue = Math.Round(SpacingValue, U.RoundDigits)
+                Length = Math.Round(Length, U.h)
+                L_first_bar_Start = Math.Round(L_first_bar_Start, U.h) : L_first_bar_End = Math.Round(L_first_bar_End, U.h)
+                L_offser_Start = Math.Round(L_offser_Start, U.h) : L_offset_End = Math.Round(L_offset_End, U.h)
+                Lcrit_Start = Math.Round(Lcrit_Start, U.h) : Lcrit_End = Math.Round(Lcrit_End, U.h)
+                SpacingValue = Math.Round(SpacingValue, U.h)
             End If
             If Offsets IsNot Nothing Then UnitConversions.UnitsConvertArray(Offsets, U.L, U.rF, DoRound)
             If StartNode IsNot Nothing Then StartNode.ModifyUnits(U, DoRound)
@@ -262,9 +260,9 @@ Partial Module SectionXmlHelper
                         If cases(i) IsNot Nothing Then loads.Add(cases(i)) : labels.Add(caseNames(i))
                     Next
                 Case Else
-                    Dim stations() As ElementForces = If(Mode = 1, TopLoads, BottomLoads)
+                    Dim stations As List(Of ElementForces) = If(Mode = 1, TopLoads, BottomLoads)
                     If stations IsNot Nothing Then
-                        For i As Integer = 0 To stations.GetUpperBound(0)
+                        For i As Integer = 0 To stations.Count - 1
                             If stations(i) IsNot Nothing Then loads.Add(stations(i)) : labels.Add(CStr(i))
                         Next
                     End If
