@@ -95,14 +95,14 @@ Partial Module CalculationModule
             If MySurface.Points IsNot Nothing Then
                 For i = 0 To MySurface.Points.GetUpperBound(0) - 1
                     Dim myNode As New HelixPile.sNodeCl With {.x = MySurface.Points(i).X, .y = MySurface.Points(i).Y}
-                    myProject.Path.PT.Add(myNode)
+                    myProject.Path.LocalNodes.Add(myNode)
                 Next
             End If
             If MyCrossSectionMapping.Count > 0 Then
 
                 For i = 0 To MyCrossSectionMapping.Count - 1
                     Dim myNode As New HelixPile.sNodeCl With {.x = MyCrossSectionMapping(i).Lng, .y = MyCrossSectionMapping(i).Lat}
-                    myProject.Path.c.Add(myNode)
+                    myProject.Path.LatitudeNodes.Add(myNode)
                 Next
             End If
 
