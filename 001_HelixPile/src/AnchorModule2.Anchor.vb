@@ -213,6 +213,29 @@ Partial Module AnchorModule2
             Return n
         End Function
 
+        ''' <summary>The anchor's head and end points (X_START, X_END), as new nodes.</summary>
+        Public Function GetStartEndNodes(ByRef DesignSections() As SummaryTableBuilder.DesignSection, ByRef Nodes As List(Of NodeTools.Node), ByVal Stage As Integer,
+                                         ByRef Walers As List(Of WalerAnalysis.Waler), ByRef Perimeters As List(Of WallModel.WallPerimeter),
+                                         ByVal UseTags As Boolean, ByRef Project As CountryLookup.ProjectModel) As List(Of NodeTools.Node)
+            Dim s As New NodeTools.Node(False) With {.X = X_START.X, .Y = X_START.Y, .Z = X_START.Z}
+            Dim e As New NodeTools.Node(False) With {.X = X_END.X, .Y = X_END.Y, .Z = X_END.Z}
+            Return New List(Of NodeTools.Node) From {s, e}
+        End Function
+
+        ''' <summary>Elevation of the anchor's head.</summary>
+        Public Function GetStartElev(ByRef DesignSections() As SummaryTableBuilder.DesignSection, ByRef Nodes As List(Of NodeTools.Node), ByVal Stage As Integer,
+                                     ByRef Walers As List(Of WalerAnalysis.Waler), ByRef Perimeters As List(Of WallModel.WallPerimeter),
+                                     ByVal UseTags As Boolean, ByRef Project As CountryLookup.ProjectModel) As Double
+            Return X_START.Z
+        End Function
+
+        ''' <summary>Distance along the waler from its start node to the anchor's head (AtStart) or end.</summary>
+        Public Function DistanceFromStartWaleNode(ByRef Waler As WalerAnalysis.Waler, ByVal AtStart As Boolean, ByRef Nodes As List(Of NodeTools.Node),
+                                                  ByRef Lines As List(Of GeometryHelpers.NodeWithLayers), ByRef Perimeters As List(Of WallModel.WallPerimeter),
+                                                  ByRef Walers As List(Of WalerAnalysis.Waler), ByVal Typology As Boolean) As Double
+            Return If(AtStart, StartOffset, EndOffset)
+        End Function
+
         ''' <summary>Tag of the model item that the anchor's head is tied to.</summary>
         Public Function getStartTagFEM(ByVal UseWallItem As Boolean, ByRef Project As CountryLookup.ProjectModel) As String
             If UseWallItem AndAlso AttachToWallItemTag <> "" Then Return AttachToWallItemTag
