@@ -222,6 +222,14 @@ Partial Module AnchorModule2
             Return New List(Of NodeTools.Node) From {s, e}
         End Function
 
+        ''' <summary>Plan angle of the anchor's axis, seen from its head (AtStart) or from its end, as StrutHelpers.Strut.MyAngle.</summary>
+        Public Function MyAngle(ByRef Nodes As List(Of NodeTools.Node), ByRef Walers As List(Of WalerAnalysis.Waler), ByVal AtStart As Boolean) As Double
+            If AtStart Then
+                Return GeometryHelpers.FindAnglefromX(X_END.X, X_END.Y, X_START.X, X_START.Y)
+            End If
+            Return GeometryHelpers.FindAnglefromX(X_START.X, X_START.Y, X_END.X, X_END.Y)
+        End Function
+
         ''' <summary>Elevation of the anchor's head.</summary>
         Public Function GetStartElev(ByRef DesignSections() As SummaryTableBuilder.DesignSection, ByRef Nodes As List(Of NodeTools.Node), ByVal Stage As Integer,
                                      ByRef Walers As List(Of WalerAnalysis.Waler), ByRef Perimeters As List(Of WallModel.WallPerimeter),

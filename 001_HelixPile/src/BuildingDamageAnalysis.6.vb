@@ -71,7 +71,7 @@ Partial Module BuildingDamageAnalysis
         End Function
 
         Public Function StructuresLatLongInsidePerimeter(ByRef PA As AreaDetector.ProjectArea, ByRef FEMSettings As ProjectInfoHelper.ProjectInfo2) As Boolean
-            If GeometryHelpers.PointInPolygon(PA.Shape.Points, AveLocation.X, AveLocation.Y) Then
+            If GeometryHelpers.PointInPolygon(PA.Shape.LocalNodes, AveLocation.X, AveLocation.Y) Then
                 Return True
             Else
                 Return False
@@ -83,7 +83,7 @@ Partial Module BuildingDamageAnalysis
             If Structures.Count = 0 Then Exit Sub
             PA.Shape.SetLocalCoordinatesFromGlobal(FEMSettings)
 
-            If PA.Shape.LocalCoordinates.Count <= BinaryResources.GetInt(3) Then Exit Sub
+            If PA.Shape.LocalNodes.Count <= BinaryResources.GetInt(3) Then Exit Sub
 
             For i As Integer = Structures.Count - 1 To 0 Step -1
                 If Structures(i).StructuresLatLongInsidePerimeter(PA, FEMSettings) = False Then

@@ -10,7 +10,7 @@ Partial Module CalculationModule
             If MySurfaceLine.Points IsNot Nothing Then
                 For i = 0 To MySurfaceLine.Points.GetUpperBound(0) - 1
                     Dim myNode As New HelixPile.sNodeCl With {.x = MySurfaceLine.Points(i).X, .y = MySurfaceLine.Points(i).Y}
-                    myProject.Shape.PT.Add(myNode)
+                    myProject.Shape.LocalNodes.Add(myNode)
                 Next
             End If
 
@@ -54,14 +54,14 @@ Partial Module CalculationModule
                 For i = 0 To m - maxsk
 
                     Dim myNode As New HelixPile.sNodeCl With {.x = MyMapping(i).Lng, .y = MyMapping(i).Lat}
-                    myProject.Shape.c.Add(myNode)
+                    myProject.Shape.LatitudeNodes.Add(myNode)
                 Next
             End If
 
             If MySurfaceLine.Points IsNot Nothing Then
                 For i = 0 To MySurfaceLine.Points.GetUpperBound(0) - 1 - maxsk
                     Dim myNode As New HelixPile.sNodeCl With {.x = MySurfaceLine.Points(i).X, .y = MySurfaceLine.Points(i).Y}
-                    myProject.Shape.PT.Add(myNode)
+                    myProject.Shape.LocalNodes.Add(myNode)
                 Next
             End If
 
