@@ -290,10 +290,17 @@ Partial Module AnchorModule2
             InJectionPartOnly = (Math.PI * (x2.Dfix * prj.GeneralInfo.Span) ^ 4) / 64
         End Sub
 
-        Public Function GetBracingLineByTag(ByRef BracingTag As String, ByRef WP As List(Of WallModel.WallPerimeter)) As WallModel.WallPerimeter
+        ''' <summary>The bracing line with the tag, from the wall segments of the perimeters.</summary>
+        Public Function GetBracingLineByTag(ByRef BracingTag As String, ByRef WP As List(Of WallModel.WallPerimeter)) As BracingModel.BracingLine
             If WP Is Nothing Then Return Nothing
             For Each p In WP
-                If p.Tag = BracingTag Then Return p
+                If p.SEGS Is Nothing Then Continue For
+                For Each seg In p.SEGS
+                    If seg.BracingLines Is Nothing Then Continue For
+                    For Each b In seg.BracingLines
+                        If b.Tag = BracingTag Then Return b
+                    Next
+                Next
             Next
             Return Nothing
         End Function
