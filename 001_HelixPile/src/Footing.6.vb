@@ -456,7 +456,7 @@ Partial Module MOD_Footings
         Public localX As Double
         Public localY As Double
         Public localROT As Double
-        Public MyPile As New Pile
+        Public MyPile As New MOD_PileClass.Pile
         Public PileIsFixed As Boolean
         Public UserPY As New PYgroupFactors
         Public DET As New ConcreteDetailedSection
@@ -473,7 +473,7 @@ Partial Module MOD_Footings
             F.localY = localY
             F.localROT = localROT
             F.PileIsFixed = PileIsFixed
-            F.MyPile = New Pile
+            F.MyPile = New MOD_PileClass.Pile
             F.UserPY = New PYgroupFactors
             F.EmbedmentIntoCap = EmbedmentIntoCap
             F.UseHeaderPlate = UseHeaderPlate

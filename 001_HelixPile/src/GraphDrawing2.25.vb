@@ -470,8 +470,8 @@ Partial Module GraphDrawing2
     End Structure
 
     Public Structure DataPoint
-        Public XCoordinate As Double
-        Public YCoordinate As Double
+        Public X As Double
+        Public Y As Double
         Public Anchor As PathDetection.PathShape
     End Structure
 

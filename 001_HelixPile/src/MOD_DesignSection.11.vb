@@ -168,7 +168,7 @@ Partial Module MOD_DesignSection
 
     End Sub
 
-    Public Sub DrawPileSupports(ByRef g As Graphics, ByRef MySP As List(Of Pile),
+    Public Sub DrawPileSupports(ByRef g As Graphics, ByRef MySP As List(Of MOD_PileClass.Pile),
                                 ByRef MyG As GraphSetting, MyI As ProjectInformation, ByVal MyXo As Integer,
                                 ByVal MyYo As Integer, ByVal SCLLOAD As Double, ByRef StageCur As Integer,
                                 ByRef ShowTransparentB As Boolean, ByRef TranLevel1 As Integer, ByRef ShowStressCheckB As Boolean,
@@ -261,7 +261,7 @@ skipfc:
     ''' and no stone column stress graph. It also passes on the critical-failure and all-GEO-values
     ''' options in place of False and the global setting.
     ''' </summary>
-    Public Sub DrawPile(ByRef g As Graphics, ByVal MySP As Pile, ByRef MyG As GraphSetting,
+    Public Sub DrawPile(ByRef g As Graphics, ByVal MySP As MOD_PileClass.Pile, ByRef MyG As GraphSetting,
                         MyI As ProjectInformation, ByVal MyXo As Integer, ByVal MyYo As Integer, ByVal SCLLOAD As Double,
                         ByRef StageCur As Integer, ByRef ShowTransparentB As Boolean, ByRef TranLevel1 As Integer, ByRef ShowStressCheckB As Boolean,
                         ByRef ResultOptionB As Integer, ByRef MyFont As Font, ByRef DS As DesignSection, ByRef OptShowOnlyCriticalFailureB As Boolean, ByRef OptShow_AllGEOvalues As Boolean)

@@ -184,7 +184,7 @@ Partial Module MOD_DesignSection
                 DS2.Supports.Clear()
                 NStages = DS1.Supports.Count - 1
                 For i = 0 To NStages
-                    DS2.Supports.Add(New Pile)
+                    DS2.Supports.Add(New MOD_PileClass.Pile)
                     DS1.Supports(i).Copy(DS2.Supports(i), False, True)
                 Next
             Catch ex As Exception

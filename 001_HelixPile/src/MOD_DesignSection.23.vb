@@ -261,7 +261,7 @@ Partial Module MOD_DesignSection
                         n = XN.InnerText
                         Supports.Clear()
                     Case "HelicalPile"
-                        Supports.Add(New Pile)
+                        Supports.Add(New MOD_PileClass.Pile)
                         Dim i1 As Integer = Supports.Count - 1
                         Supports(i1).MyPile.ReadFromXML(XN)
                         ' Called right after ReadFromXML so it works on the loaded pile data.

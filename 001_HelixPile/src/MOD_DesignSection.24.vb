@@ -539,7 +539,7 @@ Partial Module MOD_DesignSection
 #End Region
 #Region "Results"
 #Region "Lateral analysis"
-        Public Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef MyN As Integer, ByRef SP As Pile, ByRef MyDrawResults() As Boolean, ByRef MyG As GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef OptShowAxistype As Integer)
+        Public Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef MyN As Integer, ByRef SP As MOD_PileClass.Pile, ByRef MyDrawResults() As Boolean, ByRef MyG As GraphSetting, ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef OptShowAxistype As Integer)
             ' iC ends as the number of selected panels minus one, so -1 means nothing is drawn.
             ' Flags 44 and 48 share a single panel. MyDrawResults needs at least 53 entries.
             Dim iC As Integer = -1

@@ -25,7 +25,7 @@ Partial Module MOD_DesignSection
         Public SoilNails As New List(Of Object)
         Public LineLoads As New List(Of LineLoads.LineLoad)
         Public Surcharges As New List(Of MOD_Surcharges.Surcharge)
-        Public Supports As New List(Of Pile)
+        Public Supports As New List(Of MOD_PileClass.Pile)
         Public LayerLines As New List(Of SurfaceLine)
         Public PorePressureLines As New List(Of SurfaceLine)
         Public CustomSoilLineTablePosition As Integer = -1
@@ -62,7 +62,7 @@ Partial Module MOD_DesignSection
 
         Public DCP_Index As Integer = -1
 
-        Public Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef MyN As Integer, ByRef SP As Pile, ByRef MyDrawResults() As Boolean, ByRef MyG As GraphSetting,
+        Public Sub DrawLateralAnalysisResults(ByRef g As Graphics, ByRef MyN As Integer, ByRef SP As MOD_PileClass.Pile, ByRef MyDrawResults() As Boolean, ByRef MyG As GraphSetting,
                                               ByRef MyXo As Integer, ByRef MyYo As Integer, ByRef Width1 As Double, ByRef OffX As Double, ByRef RES As HelicalPileResults, ByRef OptShowAxisType As Integer)
             Dim ScaleM As Double, ScaleV As Double, ScaleD As Double, ScaleH As Double, OffsetX As Double
             ' The gap is 20 drawing units converted through MyG.ScaleX, so ScaleX 4 gives a Gap of
@@ -323,7 +323,7 @@ Partial Module MOD_DesignSection
             On Error GoTo L1
             Dim Result As Boolean
 
-            For Each MyP As Pile In Supports 'pile
+            For Each MyP As MOD_PileClass.Pile In Supports 'pile
                 ' TotalLoadXmin is indexed with the bound of TotalLoadXmax, so an index error here
                 ' ends the search through L1 and returns False.
                 For i = 0 To MyP.MyLoads.TotalLoadXmax.GetUpperBound(0)
@@ -360,7 +360,7 @@ L1:
             On Error GoTo L1
             Dim Result As Boolean
 
-            For Each MyP As Pile In Supports 'pile
+            For Each MyP As MOD_PileClass.Pile In Supports 'pile
                 ' Stages past the end of the load arrays use the last entry. Example: an upper
                 ' bound of 2 with MyN 5 checks entry 2.
                 Dim N As Integer = Math.Min(MyP.MyLoads.TotalLoadXmax.GetUpperBound(0), MyN)
@@ -610,7 +610,7 @@ L4:
             Dim m As Double = 1.5
             ' Unit systems above 1 use 0.5 instead of 1.5.
             If ProjectInfo.UnitSystem > 1 Then m = 1.5 / 3
-            Dim MyP As Pile = New Pile
+            Dim MyP As MOD_PileClass.Pile = New MOD_PileClass.Pile
             Supports(0).Copy(MyP, True, True)
             ' With UseDSpile True, the copied pile keeps its own type and section.
             If UseDSpile = False Then

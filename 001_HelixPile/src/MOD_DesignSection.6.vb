@@ -97,7 +97,7 @@ Partial Module MOD_DesignSection
         Dim istring As String
         Dim ii As Integer
 
-        Dim MyPile As Pile
+        Dim MyPile As MOD_PileClass.Pile
         Dim MatStr As String
         Dim Myx As Integer
 

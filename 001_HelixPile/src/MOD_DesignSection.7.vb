@@ -431,12 +431,12 @@ Partial Module MOD_DesignSection
     End Sub
 
 
-    Public Sub SetDefaultSupports(ByRef SP As List(Of Pile), nStages1 As Integer, ByRef DS As DesignSection)
+    Public Sub SetDefaultSupports(ByRef SP As List(Of MOD_PileClass.Pile), nStages1 As Integer, ByRef DS As DesignSection)
         ' Default supports are only created in the demo. Otherwise SP is left untouched.
         If VersionDemo Then
 
             SP.Clear()
-            SP.Add(New Pile)
+            SP.Add(New MOD_PileClass.Pile)
             Dim nL As Integer = SP.Count - 1
             Dim il As Integer
             Dim dF As Double = 5.0
@@ -483,7 +483,7 @@ Partial Module MOD_DesignSection
         nStages1 = DS.Stages.GetUpperBound(0)
         Dim ik As Integer
         For ik = 0 To 0
-            DS.Supports.Add(New Pile)
+            DS.Supports.Add(New MOD_PileClass.Pile)
             DS.Supports(ik).MyPile.Type = 0
             DS.Supports(ik).MyPile.Index = 0
             DS.Supports(ik).MyPile.X = 0

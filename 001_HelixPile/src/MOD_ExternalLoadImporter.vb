@@ -620,7 +620,7 @@ Module MOD_ExternalLoadImporter
             Select Case o.DeepFNDTYPE
                 Case 0
                     ' For case 0, ItemIndex must be a valid index into DS.Supports.
-                    Dim ps As Pile = DS.Supports(o.ItemIndex)
+                    Dim ps As MOD_PileClass.Pile = DS.Supports(o.ItemIndex)
                     ' Loads are matched by connection tag, not by joint name, so pushing the same
                     ' connection again overwrites its earlier load instead of adding a second one.
                     Dim indexMyLoadExisting As List(Of Integer) = BasicLoad.ReturnListMatchingExternalConnectionTagIndex(o.TAG, ps.MyLoads.MyLoads)

@@ -194,7 +194,7 @@ Partial Friend Module MOD_ImportDingo
                         End If
 
                         .ResetStages(0)
-                        .Supports = New List(Of Pile)
+                        .Supports = New List(Of MOD_PileClass.Pile)
                         .Water.g = 10.0 'in all cases, since kN/m3 it is always 10.0
                         .Supports.Add(newPile)
 

@@ -11,7 +11,7 @@ Partial Module MOD_ImportDingo
         ''' last concrete grade slot used; it advances and the global Concrete array may grow when a
         ''' new grade is met.
         ''' </summary>
-        Public Function ImportPileNonHelicalSection(ByRef p As DingoPile, ByRef o As Pile, ByRef b As BoringHelpers.Boring, ByRef iCONC As Integer) As Object
+        Public Function ImportPileNonHelicalSection(ByRef p As DingoPile, ByRef o As MOD_PileClass.Pile, ByRef b As BoringHelpers.Boring, ByRef iCONC As Integer) As Object
             Dim rebarMaterial As Boolean = True
             Dim iType As Integer = 0
             Dim cs As New ConcreteSection(iType)

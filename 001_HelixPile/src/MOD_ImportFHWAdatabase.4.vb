@@ -393,8 +393,8 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <summary>
     ''' Create a DeepFND pile object from FHWA foundation data
     ''' </summary>
-    Private Function CreatePileFromFHWAFixed(foundation As FHWAFoundation, projectData As FHWAProjectData, ByRef iConc As Integer) As Pile
-        Dim newPile As New Pile()
+    Private Function CreatePileFromFHWAFixed(foundation As FHWAFoundation, projectData As FHWAProjectData, ByRef iConc As Integer) As MOD_PileClass.Pile
+        Dim newPile As New MOD_PileClass.Pile()
 
         Try
             'Set basic pile properties

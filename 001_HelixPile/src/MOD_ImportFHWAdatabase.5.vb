@@ -14,7 +14,7 @@ Imports System.Text.Json
 
 Partial Module MOD_ImportFHWAdatabase
 
-    Private Function ImportFHWAPileNonHelicalSectionFixed(foundation As FHWAFoundation, ByRef pile As Pile, ByRef b As BoringHelpers.Boring, ByRef iConc As Integer) As List(Of Object)
+    Private Function ImportFHWAPileNonHelicalSectionFixed(foundation As FHWAFoundation, ByRef pile As MOD_PileClass.Pile, ByRef b As BoringHelpers.Boring, ByRef iConc As Integer) As List(Of Object)
         Dim sections As New List(Of Object)()
         ' Plug condition 1 is the default for every type, and only SH sets it to 0. It is set
         ' before the Try so the fallback path keeps it too.
@@ -131,7 +131,7 @@ Partial Module MOD_ImportFHWAdatabase
     End Function
 
     Private Sub ConfigureFHWADesignSectionFixed(ByRef ds As MOD_DesignSection.DesignSection, foundation As FHWAFoundation,
-                                          projectData As FHWAProjectData, pile As Pile, DLoffsetTOP As Double)
+                                          projectData As FHWAProjectData, pile As MOD_PileClass.Pile, DLoffsetTOP As Double)
         ' Any failure is only logged, so ds may be left partly configured.
         Try
             ' Set basic properties
@@ -140,7 +140,7 @@ Partial Module MOD_ImportFHWAdatabase
             ds.ResetStages(0)
 
             ' Initialize supports list and add foundation
-            ds.Supports = New List(Of Pile)
+            ds.Supports = New List(Of MOD_PileClass.Pile)
             ds.Supports.Add(pile)
             ds.Water.g = 10.0
 

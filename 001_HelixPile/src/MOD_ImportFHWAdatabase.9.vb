@@ -5,7 +5,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <summary>
     ''' Set FHWA pile position in DeepFND coordinate system
     ''' </summary>
-    Private Sub SetFHWAPilePositionFixed(ByRef pile As Pile, foundation As FHWAFoundation, projectData As FHWAProjectData)
+    Private Sub SetFHWAPilePositionFixed(ByRef pile As MOD_PileClass.Pile, foundation As FHWAFoundation, projectData As FHWAProjectData)
         ' Convert ground elevation to meters for DeepFND
         If foundation.GroundElevation.HasValue Then
             ' Ground elevation takes precedence, then the project reference elevation, then 0. If
@@ -46,7 +46,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <summary>
     ''' Set FHWA pile installation method
     ''' </summary>
-    Private Sub SetFHWAPileInstallationMethod(ByRef pile As Pile, foundation As FHWAFoundation)
+    Private Sub SetFHWAPileInstallationMethod(ByRef pile As MOD_PileClass.Pile, foundation As FHWAFoundation)
         ' Map FHWA construction method to DeepFND installation method
         Select Case foundation.ConstructionMethod?.ToUpper()
             ' A null ConstructionMethod falls through to Case Else, where the pile type decides.
@@ -113,7 +113,7 @@ Partial Module MOD_ImportFHWAdatabase
     ''' <summary>
     ''' Set FHWA construction details
     ''' </summary>
-    Private Sub SetFHWAConstructionDetails(ByRef pile As Pile, foundation As FHWAFoundation)
+    Private Sub SetFHWAConstructionDetails(ByRef pile As MOD_PileClass.Pile, foundation As FHWAFoundation)
         ' Set construction dates
         If foundation.InstallDate.HasValue Then
             ' CStr formats the date with the current culture.

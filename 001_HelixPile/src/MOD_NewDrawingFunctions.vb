@@ -356,7 +356,7 @@ Module MOD_NewDrawingFunctions
     ''' and returns -1. If clearing throws, the outer Catch ends the method with only part of the
     ''' list cleared.
     ''' </summary>
-    Public Function DetectHelicalSupportPixel(ByVal MySP As List(Of Pile), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
+    Public Function DetectHelicalSupportPixel(ByVal MySP As List(Of MOD_PileClass.Pile), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
         Dim nmax, n As Integer
         Dim SelPileIndex As Integer = -1
         Try
@@ -557,7 +557,7 @@ Module MOD_NewDrawingFunctions
     ''' <summary>
     ''' Applies the same exclusive selection to the piles' load group outlines.
     ''' </summary>
-    Public Function DetectLoadGroupPixel(ByRef MySP As List(Of Pile), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
+    Public Function DetectLoadGroupPixel(ByRef MySP As List(Of MOD_PileClass.Pile), ByRef MyX As Integer, ByRef MyY As Integer, ByRef ChangeHasOccured As Boolean) As Integer
         Dim nmax, n As Integer
         Dim SelPileIndex As Integer = -1
         Try

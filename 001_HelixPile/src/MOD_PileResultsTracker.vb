@@ -54,7 +54,7 @@ Module MOD_PileResultsTracker
         ''' One soil reaction value is taken per stress point, so PYpileRES must hold at least as
         ''' many entries as Z for this stage.
         ''' </summary>
-        Public Sub SetFromHreaction(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+        Public Sub SetFromHreaction(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If SH Is Nothing Then SH = New TrackGraph("Lateral soil reaction")
             If SH.MyDetect Is Nothing Then SH.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
@@ -69,7 +69,7 @@ Module MOD_PileResultsTracker
         ''' Each element carries a top and a bottom moment, which are passed as two separate series
         ''' at the same stress points.
         ''' </summary>
-        Public Sub SetFromMoment(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+        Public Sub SetFromMoment(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If M Is Nothing Then M = New TrackGraph("Moment")
             If M.MyDetect Is Nothing Then M.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
@@ -86,7 +86,7 @@ Module MOD_PileResultsTracker
         ''' Each element carries a top and a bottom shear, which are passed as two separate series
         ''' just as for the moment.
         ''' </summary>
-        Public Sub SetFromShear(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+        Public Sub SetFromShear(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If V Is Nothing Then V = New TrackGraph("Shear")
             If V.MyDetect Is Nothing Then V.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
@@ -99,7 +99,7 @@ Module MOD_PileResultsTracker
             V.SetFromRotatedGraph(V.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1, tempV2)
         End Sub
 
-        Public Sub SetFromDX(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+        Public Sub SetFromDX(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If DX Is Nothing Then DX = New TrackGraph("Shear")
             If DX.MyDetect Is Nothing Then DX.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
@@ -115,7 +115,7 @@ Module MOD_PileResultsTracker
         ''' point is plotted at 7. IsTension picks the tension or the compression capacity curve,
         ''' and both use the same depth axis.
         ''' </summary>
-        Public Sub SetFromGEOALL(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphSetting, ByRef IsTension As Boolean)
+        Public Sub SetFromGEOALL(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphSetting, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphSetting, ByRef IsTension As Boolean)
             If GEOALL Is Nothing Then GEOALL = New TrackGraph("Allowable geotechnical capacity")
             If GEOALL.MyDetect Is Nothing Then GEOALL.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.Zdepth.GetUpperBound(0)
@@ -138,7 +138,7 @@ Module MOD_PileResultsTracker
         ''' Same depth convention as the allowable curve, but it reads the ultimate tension or
         ''' compression capacity.
         ''' </summary>
-        Public Sub SetFromGEOULT(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphSetting, ByRef IsTension As Boolean)
+        Public Sub SetFromGEOULT(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphSetting, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphSetting, ByRef IsTension As Boolean)
             If GEOULT Is Nothing Then GEOALL = New TrackGraph("Ultimate geotechnical capacity")
             If GEOULT.MyDetect Is Nothing Then GEOALL.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.Zdepth.GetUpperBound(0)
@@ -161,7 +161,7 @@ Module MOD_PileResultsTracker
         ''' Torque points use their own depth array Ztorque, measured from MyP.Z as for the capacity
         ''' curves.
         ''' </summary>
-        Public Sub SetFromTorque(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphSetting)
+        Public Sub SetFromTorque(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphSetting, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphSetting)
             If Torque Is Nothing Then Torque = New TrackGraph("Installation torque")
             If Torque.MyDetect Is Nothing Then Torque.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.Ztorque.GetUpperBound(0)
@@ -178,7 +178,7 @@ Module MOD_PileResultsTracker
         ''' from the stress points. Settlement y is negated so that it is plotted downward: y = 0.02
         ''' goes in at -0.02.
         ''' </summary>
-        Public Sub SetFromDY(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphSetting)
+        Public Sub SetFromDY(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphSetting, ByRef MyXplot As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef MyGS As GraphSetting)
             If DY Is Nothing Then Torque = New TrackGraph("Settlement")
             If DY.MyDetect Is Nothing Then DY.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim N As Integer = MyP.MyRes.PYresponse(MyN).P.GetUpperBound(0)
@@ -194,7 +194,7 @@ Module MOD_PileResultsTracker
         ''' The same shaft value is passed as both the top and the bottom series, so the two-series
         ''' form of the rotated graph gets identical values at each point.
         ''' </summary>
-        Public Sub SetFromSideShear(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+        Public Sub SetFromSideShear(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If tF_shaft Is Nothing Then tF_shaft = New TrackGraph("Side shear")
             If tF_shaft.MyDetect Is Nothing Then tF_shaft.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
@@ -207,7 +207,7 @@ Module MOD_PileResultsTracker
             tF_shaft.SetFromRotatedGraph(tF_shaft.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1, tempV2)
         End Sub
 
-        Public Sub SetFromUwave(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+        Public Sub SetFromUwave(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If SH Is Nothing Then SH = New TrackGraph("Wave load")
             If SH.MyDetect Is Nothing Then SH.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)
@@ -218,7 +218,7 @@ Module MOD_PileResultsTracker
             SH.SetFromRotatedGraph(SH.MyDetect.GRP, MyP.MyRes.StressPoints(MyN).X, MyP.MyRes.StressPoints(MyN).Z, MyG, SCLRESULT, Xo, Yo, Offset, 2, tempV1)
         End Sub
 
-        Public Sub SetFromUFlow(ByRef MyN As Integer, ByRef MyP As Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
+        Public Sub SetFromUFlow(ByRef MyN As Integer, ByRef MyP As MOD_PileClass.Pile, ByRef MyG As GraphSetting, ByRef SCLRESULT As Double, ByRef Xo As Integer, ByRef Yo As Integer, ByRef Offset As Double)
             If SH Is Nothing Then SH = New TrackGraph("Flow load")
             If SH.MyDetect Is Nothing Then SH.MyDetect = New DetectionPath(0, 0, 0, 0)
             Dim UB As Integer = MyP.MyRes.StressPoints(MyN).Z.GetUpperBound(0)

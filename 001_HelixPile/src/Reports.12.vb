@@ -379,7 +379,7 @@ Partial Module Reports
                         Dim DsProjectInfo As ProjectInformation
                         Dim MyXY As GraphSetting = thisDs.GlobalXY
                         DsProjectInfo = thisDs.MyInfo
-                        Dim thisPile As Pile = thisDs.Supports(iH)
+                        Dim thisPile As MOD_PileClass.Pile = thisDs.Supports(iH)
 
                         ' For deep foundations with footings, the results come from the critical
                         ' pile of the critical footing instead of the support. Both indices must

@@ -345,7 +345,7 @@ Partial Module Reports
         ''' This gives a two-column table of the reaction Fx per stage for one support, headed by
         ''' its index.
         ''' </summary>
-        Private Shared Function reaction(ByRef sp As Pile, ByVal index As Integer) As XtraReport
+        Private Shared Function reaction(ByRef sp As MOD_PileClass.Pile, ByVal index As Integer) As XtraReport
 
             Try
                 Dim myRep As New XtraReportBuilder
@@ -425,7 +425,7 @@ Partial Module Reports
         ''' This gives a per-stage table of the three check ratios for one support, with values
         ''' rounded to 3 decimals.
         ''' </summary>
-        Private Shared Function stressCheck(ByRef sp As Pile, ByVal index As Integer) As XtraReport
+        Private Shared Function stressCheck(ByRef sp As MOD_PileClass.Pile, ByVal index As Integer) As XtraReport
             Dim myRep As New XtraReportBuilder
 
             Try

@@ -14,7 +14,7 @@ Partial Module Reports
         ''' headers, row 1 the force unit, and row 2 + i holds stage i. Any exception returns
         ''' Nothing instead of a partial table.
         ''' </summary>
-        Private Shared Function capacity(ByRef sp As Pile, ByVal index As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Private Shared Function capacity(ByRef sp As MOD_PileClass.Pile, ByVal index As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim rb = New XtraReportBuilder
                 ' Five columns of 80 each, 400 in total. This count must match the first dimension
@@ -83,7 +83,7 @@ Partial Module Reports
             Try
 
                 Dim ds = DesignSections(dsIndex)
-                Dim Piles As List(Of Pile) = DesignSections(dsIndex).Supports
+                Dim Piles As List(Of MOD_PileClass.Pile) = DesignSections(dsIndex).Supports
 
                 If IsNothing(Piles) Then Return Nothing
 
@@ -139,7 +139,7 @@ Partial Module Reports
         End Function
 
 
-        Private Shared Function InsertPYcriteriaSummary(ByRef sp As Pile, ByRef DS As MOD_DesignSection.DesignSection) As DevExpress.XtraReports.UI.XtraReport
+        Private Shared Function InsertPYcriteriaSummary(ByRef sp As MOD_PileClass.Pile, ByRef DS As MOD_DesignSection.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim flag As Boolean
 
@@ -174,7 +174,7 @@ Partial Module Reports
             End Try
         End Function
 
-        Private Shared Function InsertPYresponse(ByRef sp As Pile, index As Integer, ByRef DS As MOD_DesignSection.DesignSection, MyN As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Private Shared Function InsertPYresponse(ByRef sp As MOD_PileClass.Pile, index As Integer, ByRef DS As MOD_DesignSection.DesignSection, MyN As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
                 ' A stage without settlement analysis throws here and yields Nothing for that
                 ' stage.
@@ -233,7 +233,7 @@ Partial Module Reports
         End Function
 
 
-        Public Shared Function InstallationTorqueTable(ByRef sp As Pile, index As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function InstallationTorqueTable(ByRef sp As MOD_PileClass.Pile, index As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim rb = New XtraReportBuilder()
                 ' When torque was not calculated this throws, so the section returns Nothing
@@ -265,7 +265,7 @@ Partial Module Reports
         Public Shared Function InsertPileStageEquationsCritical(ByRef DS As MOD_DesignSection.DesignSection) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim rb As New XtraReportBuilder
-                Dim sp As Pile
+                Dim sp As MOD_PileClass.Pile
                 ' Mode 0 reports the first support. Any other mode reports the critical pile of
                 ' the critical footing, and only when both indexes are set (0 or more).
                 If DS.DeepFNDanalysisMode = 0 Then
@@ -288,7 +288,7 @@ Partial Module Reports
 
             End Try
         End Function
-        Public Shared Function InsertPileStageEquations(ByRef SP As Pile, DSname As String) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function InsertPileStageEquations(ByRef SP As MOD_PileClass.Pile, DSname As String) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim rb As New XtraReportBuilder
                 ' The loop includes Nstages itself, so Nstages + 1 stages are visited. Inactive
@@ -305,7 +305,7 @@ Partial Module Reports
             End Try
         End Function
 
-        Public Shared Function InsertPileStageEquations(ByRef SP As Pile, DSname As String, ByRef MyN As Integer) As DevExpress.XtraReports.UI.XtraReport
+        Public Shared Function InsertPileStageEquations(ByRef SP As MOD_PileClass.Pile, DSname As String, ByRef MyN As Integer) As DevExpress.XtraReports.UI.XtraReport
             Try
                 Dim rb As New XtraReportBuilder
 

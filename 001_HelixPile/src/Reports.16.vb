@@ -45,7 +45,7 @@ Partial Module Reports
 #End Region
 
 #Region "stress strenght points along the pile"
-        Public Shared Function StressPointsAlongPile(ByRef SP As Pile, ByVal index As Integer) As XtraReport
+        Public Shared Function StressPointsAlongPile(ByRef SP As MOD_PileClass.Pile, ByVal index As Integer) As XtraReport
             Try
                 If SP Is Nothing = False Then
                     Dim rb As New XtraReportBuilder
@@ -75,7 +75,7 @@ Partial Module Reports
             End Try
 
         End Function
-        Public Shared Function StressPointsAlongPile(ByRef sp As Pile, ByVal index As Integer, ByRef MyN As Integer) As XtraReport
+        Public Shared Function StressPointsAlongPile(ByRef sp As MOD_PileClass.Pile, ByVal index As Integer, ByRef MyN As Integer) As XtraReport
             Try
                 Dim Rb As New XtraReportBuilder
                 Dim Res As String(,)
@@ -106,7 +106,7 @@ Partial Module Reports
 
         End Function
 
-        Public Shared Function StressPointsAlongPileLateral(ByRef SP As Pile, ByVal index As Integer) As XtraReport
+        Public Shared Function StressPointsAlongPileLateral(ByRef SP As MOD_PileClass.Pile, ByVal index As Integer) As XtraReport
             Try
                 If SP Is Nothing = False Then
                     Dim rb As New XtraReportBuilder
@@ -134,7 +134,7 @@ Partial Module Reports
             End Try
 
         End Function
-        Public Shared Function StressPointsAlongPileLateral(ByRef sp As Pile, ByVal index As Integer, ByRef MyN As Integer) As XtraReport
+        Public Shared Function StressPointsAlongPileLateral(ByRef sp As MOD_PileClass.Pile, ByVal index As Integer, ByRef MyN As Integer) As XtraReport
             Try
                 Dim Rb As New XtraReportBuilder
                 Dim Res As String(,)
@@ -160,7 +160,7 @@ Partial Module Reports
         End Function
 #End Region
 
-        Public Shared Function StressPointsAlongPileLateralTableResults(ByRef SP As Pile, ByVal index As Integer, ByRef DS As MOD_DesignSection.DesignSection) As XtraReport
+        Public Shared Function StressPointsAlongPileLateralTableResults(ByRef SP As MOD_PileClass.Pile, ByVal index As Integer, ByRef DS As MOD_DesignSection.DesignSection) As XtraReport
             Try
                 If SP Is Nothing = False Then
                     Dim rb As New XtraReportBuilder
@@ -202,7 +202,7 @@ Partial Module Reports
             End Try
 
         End Function
-        Public Shared Function StressPointsAlongPileLateralTableR(ByRef sp As Pile, ByVal index As Integer, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection) As XtraReport
+        Public Shared Function StressPointsAlongPileLateralTableR(ByRef sp As MOD_PileClass.Pile, ByVal index As Integer, ByRef MyN As Integer, ByRef DS As MOD_DesignSection.DesignSection) As XtraReport
             Try
                 Dim Rb As New XtraReportBuilder
                 Dim Res As String(,)
