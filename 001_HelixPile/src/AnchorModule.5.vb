@@ -84,7 +84,7 @@ Partial Module AnchorModule
             End If
 
             For j = 3 To MaxX
-                FlowBoundaryHelpers.Water_EL(IndexOfSoilReinforcement, Forces(j), pf, aIntx, pf.Walls(0).S(IndexOfSoilReinforcement))
+                FlowBoundaryHelpers.Water_EL(IndexOfSoilReinforcement, Forces(j), pf, aIntx, pf.Walls(0).Stages(IndexOfSoilReinforcement))
                 WStres_SR = FlowBoundaryHelpers.Water_UatXYZ(IndexOfSoilReinforcement, pf, Forces(j), NodeZ(j), 0, pf.ProjectInfo)
                 Dim WAT As EarthPressure.SoilLayer2 = UnitConversions.SoilAt_XYZ_DS(IndexOfSoilReinforcement, Forces(j), NodeZ(j), pf, boring, soilLayers, soilCodes, False, generateBoring, isStage0, True, project.Slabs, project, 0)
                 Y_init = SurfaceCalculations.Y_SurfaceGeneral(IndexOfSoilReinforcement, Forces(j), pf, project)
@@ -183,12 +183,12 @@ Partial Module AnchorModule
         Function Return_FS_GEO(ByRef pf As SummaryTableBuilder.DesignSection, ByRef I1 As Integer, ByRef I2 As Integer, ByRef SoilCodes As SoilCodeDefaults.SoilCodeSet, ByVal IsStage0 As Boolean) As Double
             Dim qFSmin As Double
 
-            qFSmin = pf.Walls(I1).S(I2).LoadSettings.FS_GEO
-            If pf.Walls(I1).S(I2).SoilCode_Use Then
+            qFSmin = pf.Walls(I1).Stages(I2).LoadSettings.FS_GEO
+            If pf.Walls(I1).Stages(I2).SoilCode_Use Then
                 qFSmin = SoilCodes.Cases(0).F_QskinNails
                 If SoilCodes.Cases(0).UseSoilReinf_FS_GEO Then
                     qFSmin = SoilCodes.Cases(0).FS_SoilReinforcementGeo
-                    If pf.Walls(I1).S(I2).EQ_Use Then
+                    If pf.Walls(I1).Stages(I2).EQ_Use Then
                         qFSmin = SoilCodes.Cases(0).FS_SoilReinforcementGeo_EQ
                     End If
                 End If
@@ -196,7 +196,7 @@ Partial Module AnchorModule
                     qFSmin = SoilCodeDefaults.Columns(pf.Supports(0).SoilCode_Index).Cases(pf.Supports(0).SoilCode_Case).F_QskinNails
                     If SoilCodeDefaults.Columns(pf.Supports(0).SoilCode_Index).Cases(pf.Supports(0).SoilCode_Case).UseSoilReinf_FS Then
                         qFSmin = SoilCodeDefaults.Columns(pf.Supports(0).SoilCode_Index).Cases(pf.Supports(0).SoilCode_Case).FS_SoilReinforcementGeo
-                        If pf.Walls(I1).S(I2).EQ_Use Then
+                        If pf.Walls(I1).Stages(I2).EQ_Use Then
                             qFSmin = SoilCodeDefaults.Columns(pf.Supports(0).SoilCode_Index).Cases(pf.Supports(0).SoilCode_Case).FS_SoilReinforcementGeo_EQ
                         End If
                     End If

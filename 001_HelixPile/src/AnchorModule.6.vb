@@ -133,13 +133,13 @@ Partial Module AnchorModule
 
             Select Case reinf.Type
                 Case 0
-                    If section.Walls(BinaryResources.GetInt(1)).S(stage).ShearSettings.ExamineCorrosion = True Then
+                    If section.Walls(BinaryResources.GetInt(1)).Stages(stage).ShearSettings.ExamineCorrosion = True Then
 
-                        Dim zincSettings As ReinforcementParameters = section.Walls(BinaryResources.GetInt(1)).S(stage).LoadSettings
+                        Dim zincSettings As ReinforcementParameters = section.Walls(BinaryResources.GetInt(1)).Stages(stage).LoadSettings
                         Dim _zz1 As Double = BinaryResources.GetDouble(8)
                         If zincSettings.UseZincProtection Then _zz1 = zincSettings.ZincDesignLife
                         Dim _CorrosionRate As Double
-                        _CorrosionRate = (0 - (BinaryResources.GetInt(1) And (section.Walls(BinaryResources.GetInt(1)).S(stage).ShearSettings.ExamineCorrosion = True))) - _zz1 * section.Walls(BinaryResources.GetInt(1)).S(stage).ShearSettings.CorrosionRateSoil
+                        _CorrosionRate = (0 - (BinaryResources.GetInt(1) And (section.Walls(BinaryResources.GetInt(1)).Stages(stage).ShearSettings.ExamineCorrosion = True))) - _zz1 * section.Walls(BinaryResources.GetInt(1)).Stages(stage).ShearSettings.CorrosionRateSoil
 
                         Dim tempFinalArea As Double = project.dg(reinf.Index).GetAreaWithLoss(_CorrosionRate)
                         ResSTR = PHI * project.dg(reinf.Index).Fy * tempFinalArea * section.ProjectInfo.s * section.ProjectInfo.t
@@ -239,20 +239,20 @@ Partial Module AnchorModule
                 Select Case Type
                     Case 0
                         If project.dg(Index).Is_SteelGrid() = False Then
-                            If section.Walls(BinaryResources.GetInt(1)).S(stage).EQ_Use = False Then
+                            If section.Walls(BinaryResources.GetInt(1)).Stages(stage).EQ_Use = False Then
                                 ResPhi = codes.Cases(BinaryResources.GetInt(1)).FS_SteelStrip_Static
                             Else
                                 ResPhi = codes.Cases(BinaryResources.GetInt(1)).FS_SteelStrip_Eq
                             End If
                         Else
-                            If section.Walls(BinaryResources.GetInt(1)).S(stage).EQ_Use = False Then
+                            If section.Walls(BinaryResources.GetInt(1)).Stages(stage).EQ_Use = False Then
                                 ResPhi = codes.Cases(BinaryResources.GetInt(1)).FS_SteelGrid_Static
                             Else
                                 ResPhi = codes.Cases(BinaryResources.GetInt(1)).FS_SteelGrid_Eq
                             End If
                         End If
                     Case 1, 2
-                        If section.Walls(BinaryResources.GetInt(1)).S(stage).EQ_Use = False Then
+                        If section.Walls(BinaryResources.GetInt(1)).Stages(stage).EQ_Use = False Then
                             ResPhi = codes.Cases(BinaryResources.GetInt(1)).FS_Geosynthetics_Static
                         Else
                             ResPhi = codes.Cases(BinaryResources.GetInt(1)).FS_Geosynthetics_Eq
@@ -262,9 +262,9 @@ Partial Module AnchorModule
                 Select Case Type
                     Case 0
                         ResPhi = SteelCodes.CodeRecords(section.MySupportSteelCodeULT).Yield
-                        ResPhi = section.Walls(BinaryResources.GetInt(1)).S(stage).ReturnTiebackSTRfactor(IsPermanent, SteelCodes.CodeRecords(section.SteelCodeIndex), BinaryResources.GetInt(0), project.dg(Index).Fy, section.ProjectInfo)
+                        ResPhi = section.Walls(BinaryResources.GetInt(1)).Stages(stage).ReturnTiebackSTRfactor(IsPermanent, SteelCodes.CodeRecords(section.SteelCodeIndex), BinaryResources.GetInt(0), project.dg(Index).Fy, section.ProjectInfo)
                     Case 1, 2
-                        ResPhi = section.Walls(BinaryResources.GetInt(1)).S(stage).ez
+                        ResPhi = section.Walls(BinaryResources.GetInt(1)).Stages(stage).ez
                 End Select
             End If
             Return ResPhi

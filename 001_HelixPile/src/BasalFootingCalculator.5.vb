@@ -19,7 +19,7 @@ Partial Friend Module BasalFootingCalculator
                 If Excavations(istage).Clough_Calculate Then
                     UnitConversions.ProjectName = "MODIFIED CLOUGH Formulas used in Step No.: " & iExc & " GNo.:" & istage & vbNewLine
                     If enReport IsNot Nothing Then enReport.WriteMSG(vbTab & vbTab & UnitConversions.ProjectName)
-                    Calculate_CloughDX(istage, myWall, Excavations(istage), X_Matrix.Walls(0).S(istage), X_Matrix.Water(iExc, istage), myBoring,
+                    Calculate_CloughDX(istage, myWall, Excavations(istage), X_Matrix.Walls(0).Stages(istage), X_Matrix.Water(iExc, istage), myBoring,
                                          Supports, X_Matrix.ProjectInfo, iExc, Layers, SoilParam, X_Matrix, CalculatedExcavation,
                                          HL_Clough, SoilLog, CalculatingIntegration, Excavations(istage).MyXML, IntegrationPoint, myWallPLAXIS, enGraphing)
                     HydrostaticLevel = HydrostaticLevel & HL_Clough & vbNewLine
@@ -254,7 +254,7 @@ LIMIT_XMIN:
         If X_Matrix.GetNumberOfWalls() = 0 Then Exit Sub
 
         For i As Integer = 0 To X_Matrix.GetNumberOfWalls() - 1
-            Combine_SETTLEMENTS_AllStages(X_Matrix.Walls(i).S, X_Matrix.Walls(i + 1).S,
+            Combine_SETTLEMENTS_AllStages(X_Matrix.Walls(i).Stages, X_Matrix.Walls(i + 1).Stages,
                                           WallsAreParallel, X_Matrix.ProjectInfo)
         Next
     End Sub

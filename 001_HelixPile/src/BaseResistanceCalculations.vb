@@ -20,7 +20,7 @@ Module BaseResistanceCalculations
             sRpt.Add_SimpleEqual(TextDecoder.Decode("", 62143), TextDecoder.Decode("", 62743), Math.Round(R_Wall, myZFoot.ProjectInfo.Precision), myZFoot.ProjectInfo.Panel & TextDecoder.Decode("", 63676))
 
             Dim iSoil As Integer = WallDesign.Find_iAtEL(BaseRes.RES.EL, HBase)
-            Dim pa As Double = AvailableBaseRes(BaseRes.RES.P(iSoil, iEL), R_Wall, TRET.FrictionAngle, BinaryResources.GetInt(0) <> 0, base_spring, TRET.Cohesion, sRpt, myZFoot.ProjectInfo)
+            Dim pa As Double = AvailableBaseRes(BaseRes.RES.Pressure(iSoil, iEL), R_Wall, TRET.FrictionAngle, BinaryResources.GetInt(0) <> 0, base_spring, TRET.Cohesion, sRpt, myZFoot.ProjectInfo)
 
             sRpt.Add_SimpleEqual(TextDecoder.Decode("", 63636), TextDecoder.Decode("", 62743), Math.Round(pa, myZFoot.ProjectInfo.Style), TextDecoder.Decode("", 61252) & myZFoot.ProjectInfo.Material & myZFoot.ProjectInfo.Panel & Math.Round(BaseRes.Spacing, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 59712))
 

@@ -57,22 +57,22 @@ Partial Module BeamDesignHelpers
                 Dim DIST_RIGHT, DIST_LEFT As Double
 
 
-                If DS.Walls(BinaryResources.GetInt(1)).S(WallIndex).DR_Side <= BinaryResources.GetInt(1) Then
+                If DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).DR_Side <= BinaryResources.GetInt(1) Then
                     DIST_RIGHT = DS.ProjectInfo.Right - SP.BaseOffset
                 Else
-                    DIST_RIGHT = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).nqu(BinaryResources.GetInt(1)).X
+                    DIST_RIGHT = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).nqu(BinaryResources.GetInt(1)).X
                 End If
 
                 If DS.GetNumberOfWalls > BinaryResources.GetInt(1) Then
 
-                    If DS.Walls(BinaryResources.GetInt(0)).S(WallIndex).DR_Side <= BinaryResources.GetInt(1) Then
+                    If DS.Walls(BinaryResources.GetInt(0)).Stages(WallIndex).DR_Side <= BinaryResources.GetInt(1) Then
                         DIST_LEFT = DS.ProjectInfo.Right - SP.BaseOffset
                     Else
-                        DIST_LEFT = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).nqu(BinaryResources.GetInt(1)).X
+                        DIST_LEFT = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).nqu(BinaryResources.GetInt(1)).X
                     End If
 
-                    If (DS.Walls(BinaryResources.GetInt(1)).S(WallIndex).DR_Side < BinaryResources.GetInt(1)) And (DS.Walls(BinaryResources.GetInt(0)).S(WallIndex).DR_Side > BinaryResources.GetInt(1)) Then
-                        B_Override = Math.Abs(DS.Walls(BinaryResources.GetInt(0)).MyWall.X + DS.Walls(BinaryResources.GetInt(1)).S(WallIndex).b(BinaryResources.GetInt(1)).X)
+                    If (DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).DR_Side < BinaryResources.GetInt(1)) And (DS.Walls(BinaryResources.GetInt(0)).Stages(WallIndex).DR_Side > BinaryResources.GetInt(1)) Then
+                        B_Override = Math.Abs(DS.Walls(BinaryResources.GetInt(0)).MyWall.X + DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).b(BinaryResources.GetInt(1)).X)
                     End If
                 End If
 
@@ -90,22 +90,22 @@ Partial Module BeamDesignHelpers
         Function DetermineAutoEffectiveRadiusCircularWaler(ByRef DS As SummaryTableBuilder.DesignSection, ByRef WallIndex As Integer, ByRef SP As SoilReinforcement.Support) As Double
             Dim DistR, PD_X, DistL As Double
 
-            If DS.Walls(BinaryResources.GetInt(1)).S(WallIndex).DR_Side <= BinaryResources.GetInt(1) Then
+            If DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).DR_Side <= BinaryResources.GetInt(1) Then
                 DistR = DS.ProjectInfo.Right - SP.BaseOffset
             Else
-                DistR = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).nqu(BinaryResources.GetInt(1)).X
+                DistR = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).nqu(BinaryResources.GetInt(1)).X
             End If
 
             If DS.GetNumberOfWalls > BinaryResources.GetInt(1) Then
 
-                If DS.Walls(BinaryResources.GetInt(0)).S(WallIndex).DR_Side <= BinaryResources.GetInt(1) Then
+                If DS.Walls(BinaryResources.GetInt(0)).Stages(WallIndex).DR_Side <= BinaryResources.GetInt(1) Then
                     DistL = DS.ProjectInfo.Right - SP.BaseOffset
                 Else
-                    DistL = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).nqu(BinaryResources.GetInt(1)).X
+                    DistL = SP.BaseOffset - DS.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).nqu(BinaryResources.GetInt(1)).X
                 End If
 
-                If (DS.Walls(BinaryResources.GetInt(1)).S(WallIndex).DR_Side < BinaryResources.GetInt(1)) And (DS.Walls(BinaryResources.GetInt(0)).S(WallIndex).DR_Side > BinaryResources.GetInt(1)) Then
-                    PD_X = (DS.Walls(BinaryResources.GetInt(0)).MyWall.X + DS.Walls(BinaryResources.GetInt(1)).S(WallIndex).b(BinaryResources.GetInt(1)).X) / BinaryResources.GetDouble(11)
+                If (DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).DR_Side < BinaryResources.GetInt(1)) And (DS.Walls(BinaryResources.GetInt(0)).Stages(WallIndex).DR_Side > BinaryResources.GetInt(1)) Then
+                    PD_X = (DS.Walls(BinaryResources.GetInt(0)).MyWall.X + DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).b(BinaryResources.GetInt(1)).X) / BinaryResources.GetDouble(11)
                     Select Case SP.WallIndex
                         Case 0
                             DistR = Math.Abs(PD_X - SP.BaseOffset)
@@ -113,8 +113,8 @@ Partial Module BeamDesignHelpers
                             DistL = Math.Abs(SP.BaseOffset - PD_X)
                     End Select
                 End If
-                If (DS.Walls(BinaryResources.GetInt(1)).S(WallIndex).DR_Side > BinaryResources.GetInt(1)) And (DS.Walls(BinaryResources.GetInt(0)).S(WallIndex).DR_Side < BinaryResources.GetInt(1)) Then
-                    PD_X = (DS.Walls(BinaryResources.GetInt(0)).MyWall.X + DS.Walls(BinaryResources.GetInt(1)).S(WallIndex).b(BinaryResources.GetInt(1)).X) / BinaryResources.GetDouble(11)
+                If (DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).DR_Side > BinaryResources.GetInt(1)) And (DS.Walls(BinaryResources.GetInt(0)).Stages(WallIndex).DR_Side < BinaryResources.GetInt(1)) Then
+                    PD_X = (DS.Walls(BinaryResources.GetInt(0)).MyWall.X + DS.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).b(BinaryResources.GetInt(1)).X) / BinaryResources.GetDouble(11)
                     Select Case SP.WallIndex
                         Case 0
                             DistR = Math.Abs(PD_X - SP.BaseOffset)

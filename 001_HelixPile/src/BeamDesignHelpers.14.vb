@@ -179,9 +179,9 @@ Partial Module BeamDesignHelpers
 
 
             Dim ConstCurvatureFunction As Double = 1.0#
-            Dim WallMassFactor As Double = nWall.Walls(0).S(j).DR_Side
+            Dim WallMassFactor As Double = nWall.Walls(0).Stages(j).DR_Side
             If MyStage.WallIndex = 1 Then
-                WallMassFactor = nWall.Walls(1).S(j).DR_Side
+                WallMassFactor = nWall.Walls(1).Stages(j).DR_Side
             End If
             WallMassFactor = 1.0#
 

@@ -125,9 +125,9 @@ Partial Friend Module BeamDesignHelpers
                     If Not cBIOS Is Nothing Then cBIOS.WriteSoilCodeCaseTable(tmpCode, BinaryResources.GetInt(1))
                     CurrentWallFS(StageNumber) = BinaryResources.GetDouble(9)
                     CurrentIn(StageNumber) = BinaryResources.GetInt(1) <> 0
-                    If x.Walls(BinaryResources.GetInt(1)).S(StageNumber).UseWallFS = True Then
+                    If x.Walls(BinaryResources.GetInt(1)).Stages(StageNumber).UseWallFS = True Then
                         CurrentIn(StageNumber) = True
-                        CurrentWallFS(StageNumber) = x.Walls(BinaryResources.GetInt(1)).S(StageNumber).FS_STR_Wall
+                        CurrentWallFS(StageNumber) = x.Walls(BinaryResources.GetInt(1)).Stages(StageNumber).FS_STR_Wall
                     End If
 
                     If tmpCode.Cases(BinaryResources.GetInt(1)).UseWallFS = True Then

@@ -150,7 +150,7 @@ Partial Module BeamDesignHelpers
       For i = 0 To LoadFactors.GetUpperBound(0)
         'Set load factor
         Me.AxialValues(i) = LoadFactors(i)
-        If curproject.Walls(0).S(i).im = 1 Then
+        If curproject.Walls(0).Stages(i).im = 1 Then
           StageFlags(i) = True
         End If
       Next

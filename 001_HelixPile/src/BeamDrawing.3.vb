@@ -68,7 +68,7 @@ Partial Module BeamDrawing
             For i = 0 To Nstages
 
                 If E.STAT_Use Then
-                    If E.UseSprings And E.Walls(0).S(i).bk Then
+                    If E.UseSprings And E.Walls(0).Stages(i).bk Then
                         GoTo cont_i_loop
                     End If
                 End If

@@ -228,9 +228,9 @@ Partial Module BeamDrawing
             Try
                 For k = 0 To MyExcavation.GetNumberOfStages
                     Seisfactor = True
-                    If MyExcavation.Walls(0).S(k).UseWallFS Then
+                    If MyExcavation.Walls(0).Stages(k).UseWallFS Then
                         Seisfactor = False
-                        FSWall = MyExcavation.Walls(0).S(k).FS_STR_Wall
+                        FSWall = MyExcavation.Walls(0).Stages(k).FS_STR_Wall
                     End If
 
                     MyExcavation.Return_TempUserCode(k, CurrentStage, CS)
@@ -246,7 +246,7 @@ Partial Module BeamDrawing
                         DrivingEarthFS = Math.Max(DrivingEarthFS, CS.Cases(0).F_DriveEarth)
                     End If
 
-                    Lagging_DesignWallElement(Me, Wall, MyExcavation.GetWallSection(WallIndex, MySeismicData), k, MyExcavation.Walls(0).S(k), MySeismicData.bo, MySeismicData.bp, MyExcavation.ProjectInfo, Seisfactor, DrivingEarthFS, MyExcavation.Walls(WallIndex).b, MySeismicData)
+                    Lagging_DesignWallElement(Me, Wall, MyExcavation.GetWallSection(WallIndex, MySeismicData), k, MyExcavation.Walls(0).Stages(k), MySeismicData.bo, MySeismicData.bp, MyExcavation.ProjectInfo, Seisfactor, DrivingEarthFS, MyExcavation.Walls(WallIndex).Settings, MySeismicData)
                 Next
             Catch ex As Exception
 
@@ -308,9 +308,9 @@ Partial Module BeamDrawing
 
                             WallCapacityFS = 1.0#
                             Seisfactor = True
-                            If MyExcavation.Walls(0).S(k).UseWallFS Then
+                            If MyExcavation.Walls(0).Stages(k).UseWallFS Then
                                 Seisfactor = False
-                                WallCapacityFS = MyExcavation.Walls(0).S(k).FS_STR_Wall
+                                WallCapacityFS = MyExcavation.Walls(0).Stages(k).FS_STR_Wall
                             End If
                             MyExcavation.Return_TempUserCode(k, CurrentStage, ResultsStage)
                             'If the variable is true it means we should use the ResultsStage user code coefficients
@@ -319,7 +319,7 @@ Partial Module BeamDrawing
                                 WallCapacityFS = ResultsStage.Cases(0).F_Wall
                             End If
 
-                            W1Condition.RES.PositiveIndex(k) = Find_iExc(W1Condition, MyExcavation.Walls(WallIndex).S(k))
+                            W1Condition.RES.PositiveIndex(k) = Find_iExc(W1Condition, MyExcavation.Walls(WallIndex).Stages(k))
 
                             For j = 0 To Elmax
                                 Mcode(j) = AxialForce(j, k)
@@ -333,9 +333,9 @@ Partial Module BeamDrawing
                             CopyToWallResults(W1Condition, k)
                             W1Condition.Spacing = CurrentWallSection.S
                             Dim WResults As New WallDesign.PlateSupportData
-                            WResults.SetFromWallType(W1Condition.RES, MyExcavation.Supports2, WallIndex, k, MyExcavation.Walls(WallIndex).S(k), CurrentWallSection)
+                            WResults.SetFromWallType(W1Condition.RES, MyExcavation.Supports2, WallIndex, k, MyExcavation.Walls(WallIndex).Stages(k), CurrentWallSection)
 
-                            Update_WallCapacity_M(W1Condition.RES, Mcode, k, MyExcavation.Geometry, MyExcavation.Walls(WallIndex).MyWall, MyExcavation.Walls(WallIndex).S(k), MyExcavation, MySeismicData.Concrete, MySeismicData.RebarSteel, Seisfactor, WallCapacityFS, CurrentWallSection, True, MySeismicData, WResults, WallIndex)
+                            Update_WallCapacity_M(W1Condition.RES, Mcode, k, MyExcavation.Geometry, MyExcavation.Walls(WallIndex).MyWall, MyExcavation.Walls(WallIndex).Stages(k), MyExcavation, MySeismicData.Concrete, MySeismicData.RebarSteel, Seisfactor, WallCapacityFS, CurrentWallSection, True, MySeismicData, WResults, WallIndex)
 
                             Update_WallCapacity_V(CurrentWallSection, Mcode, k, MyExcavation, WallIndex, Seisfactor, WallCapacityFS, MyExcavation.ConcCodeIndex, W1Condition.RES, True, MySeismicData, W1Condition)
 
@@ -390,7 +390,7 @@ Partial Module BeamDrawing
             ReDim C.ActiveFlags(kWallLast)
 
             C.RES.Top = Top
-            C.RES.Length = Top - Bottom
+            C.RES.L = Top - Bottom
 
             For dumk = 0 To kWallLast
                 C.ActiveFlags(dumk) = IsActive(dumk)

@@ -56,14 +56,14 @@ Partial Module BeamDrawing
 
             Select Case Me.WallIndex
                 Case 0
-                    El_2 = mydata.Walls(0).S(BoundingIndex).nqu(mydata.Walls(0).S(BoundingIndex).nqu.GetUpperBound(0)).Y
-                    El_1 = mydata.Walls(0).S(BoundingIndex).b(0).Y
-                    Side = mydata.Walls(0).S(BoundingIndex).DR_Side
+                    El_2 = mydata.Walls(0).Stages(BoundingIndex).nqu(mydata.Walls(0).Stages(BoundingIndex).nqu.GetUpperBound(0)).Y
+                    El_1 = mydata.Walls(0).Stages(BoundingIndex).b(0).Y
+                    Side = mydata.Walls(0).Stages(BoundingIndex).DR_Side
 
                 Case 1
-                    El_2 = mydata.Walls(1).S(BoundingIndex).nqu(mydata.Walls(1).S(BoundingIndex).nqu.GetUpperBound(0)).Y
-                    El_1 = mydata.Walls(1).S(BoundingIndex).b(0).Y
-                    Side = mydata.Walls(1).S(BoundingIndex).DR_Side
+                    El_2 = mydata.Walls(1).Stages(BoundingIndex).nqu(mydata.Walls(1).Stages(BoundingIndex).nqu.GetUpperBound(0)).Y
+                    El_1 = mydata.Walls(1).Stages(BoundingIndex).b(0).Y
+                    Side = mydata.Walls(1).Stages(BoundingIndex).DR_Side
             End Select
             Dim dz As Double = 0.02
             If mydata.ProjectInfo.UnitSystem = mdEnums.UnitSystemType.SI Then

@@ -165,7 +165,7 @@ Partial Module BeamDrawing
     Sub WallElementClassicalWarning(ByVal section As SummaryTableBuilder.DesignSection)
         If Not SoilSpringSetup.MseCalculator.IsEnabled AndAlso section.Anchors.Count <> 0 AndAlso ClassicalWarningDisabled Then
             Dim stageCount As Integer = section.GetNumberOfStages()
-            If section.Walls(BinaryResources.GetInt(1)).S(stageCount).h <> BinaryResources.GetInt(28) Then
+            If section.Walls(BinaryResources.GetInt(1)).Stages(stageCount).h <> BinaryResources.GetInt(28) Then
                 Try
                     Dim lastIndex As Integer = section.Anchors.Count - BinaryResources.GetInt(0)
                     If section.UseConventional And If(section.UseSprings, 1, 0) = BinaryResources.GetInt(1) AndAlso MsgBox(TextDecoder.Decode("", 61794) & TextDecoder.Decode("", 58939) & TextDecoder.Decode("", 61479) & TextDecoder.Decode("", 62356), BinaryResources.GetInt(15), TextDecoder.Decode("", 60538)) = BinaryResources.GetInt(18) Then ClassicalWarningDisabled = CBool(BinaryResources.GetInt(1))
@@ -179,25 +179,25 @@ Partial Module BeamDrawing
         Dim lastCodeIndex As Integer
         Dim hasEnabledCode As Boolean
         Try
-            Dim lastEntryIndex As Integer = section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).MultCode.Count - BinaryResources.GetInt(0)
+            Dim lastEntryIndex As Integer = section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode.Count - BinaryResources.GetInt(0)
             lastCodeIndex = SoilCodeDefaults.ColumnList.Count - BinaryResources.GetInt(0)
-            For Each codeEntry As StageListHelpers.SoilCodeEntry In section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).MultCode
+            For Each codeEntry As StageListHelpers.SoilCodeEntry In section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode
                 codeEntry.IsIncluded = CBool(BinaryResources.GetInt(1))
                 If codeEntry.Enabled Then hasEnabledCode = CBool(BinaryResources.GetInt(0))
                 codeEntry.CodeIndex = Math.Min(codeEntry.CodeIndex, lastCodeIndex)
             Next
             If Not hasEnabledCode Then
-                If section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).MultCode.Count > BinaryResources.GetInt(1) Then
-                    section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).MultCode(BinaryResources.GetInt(1)).Enabled = CBool(BinaryResources.GetInt(0))
+                If section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode.Count > BinaryResources.GetInt(1) Then
+                    section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode(BinaryResources.GetInt(1)).Enabled = CBool(BinaryResources.GetInt(0))
                 Else
-                    section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).MultCode.Add(New StageListHelpers.SoilCodeEntry() With {.Enabled = CBool(BinaryResources.GetInt(0)), .CodeIndex = BinaryResources.GetInt(1)})
+                    section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode.Add(New StageListHelpers.SoilCodeEntry() With {.Enabled = CBool(BinaryResources.GetInt(0)), .CodeIndex = BinaryResources.GetInt(1)})
                 End If
             End If
             If stageCount >= BinaryResources.GetInt(0) Then
                 For j As Integer = BinaryResources.GetInt(0) To section.GetNumberOfWalls() Step BinaryResources.GetInt(0)
                     For i As Integer = BinaryResources.GetInt(1) To stageCount Step BinaryResources.GetInt(0)
-                        section.Walls(j).S(i).MultCode.Clear()
-                        section.Walls(j).S(i).MultCode = StageListHelpers.SoilCodeEntry.CloneList(section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).MultCode)
+                        section.Walls(j).Stages(i).MultCode.Clear()
+                        section.Walls(j).Stages(i).MultCode = StageListHelpers.SoilCodeEntry.CloneList(section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode)
                     Next
                 Next
             End If

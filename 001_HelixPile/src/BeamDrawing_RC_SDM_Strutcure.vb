@@ -177,15 +177,15 @@ Partial Module BeamDrawing
                     Try
                         If bIncludeM Then
                             For I = tmp_SectionIndex To tmp_SectionIndex + iCount
-                                DetailElements(J).MomentI(I - tmp_SectionIndex, StageIndex) = BaseWall.RES.M(I, StageIndex) * adj_M_toElem(I, J) * PropertyRatio
+                                DetailElements(J).MomentI(I - tmp_SectionIndex, StageIndex) = BaseWall.RES.Moment(I, StageIndex) * adj_M_toElem(I, J) * PropertyRatio
                                 DetailElements(J).MomentJ(I - tmp_SectionIndex, StageIndex) = DetailElements(J).MomentI(I - tmp_SectionIndex, StageIndex)
-                                DetailElements(J).ShearI(I - tmp_SectionIndex, StageIndex) = BaseWall.RES.VI(I, StageIndex) * adj_M_toElem(I, J) * PropertyRatio
-                                DetailElements(J).ShearJ(I - tmp_SectionIndex, StageIndex) = BaseWall.RES.VJ(I, StageIndex) * adj_M_toElem(I, J) * PropertyRatio
+                                DetailElements(J).ShearI(I - tmp_SectionIndex, StageIndex) = BaseWall.RES.ShearI(I, StageIndex) * adj_M_toElem(I, J) * PropertyRatio
+                                DetailElements(J).ShearJ(I - tmp_SectionIndex, StageIndex) = BaseWall.RES.ShearJ(I, StageIndex) * adj_M_toElem(I, J) * PropertyRatio
                             Next
                         End If
                         If bIncludeF Then
                             For I = tmp_SectionIndex To tmp_SectionIndex + iCount
-                                DetailElements(J).AxialForce(I - tmp_SectionIndex, StageIndex) = BaseWall.RES.P(I, StageIndex) * adj_M_toBT(I, J) * PropertyRatio
+                                DetailElements(J).AxialForce(I - tmp_SectionIndex, StageIndex) = BaseWall.RES.Pressure(I, StageIndex) * adj_M_toBT(I, J) * PropertyRatio
                             Next
                         End If
                     Catch ex As Exception
@@ -196,14 +196,14 @@ Partial Module BeamDrawing
             '''Điều chỉnh nội lực trong vách để lại
             If bIncludeM Then
                 For I = 0 To imax
-                    BaseWall.RES.M(I, StageIndex) = CompartmentTypeAfterChanging(I) * BaseWall.RES.M(I, StageIndex) * Top_LeftLimitWall(I)
-                    BaseWall.RES.VI(I, StageIndex) = CompartmentTypeAfterChanging(I) * BaseWall.RES.VI(I, StageIndex) * Top_LeftLimitWall(I)
-                    BaseWall.RES.VJ(I, StageIndex) = CompartmentTypeAfterChanging(I) * BaseWall.RES.VJ(I, StageIndex) * Top_LeftLimitWall(I)
+                    BaseWall.RES.Moment(I, StageIndex) = CompartmentTypeAfterChanging(I) * BaseWall.RES.Moment(I, StageIndex) * Top_LeftLimitWall(I)
+                    BaseWall.RES.ShearI(I, StageIndex) = CompartmentTypeAfterChanging(I) * BaseWall.RES.ShearI(I, StageIndex) * Top_LeftLimitWall(I)
+                    BaseWall.RES.ShearJ(I, StageIndex) = CompartmentTypeAfterChanging(I) * BaseWall.RES.ShearJ(I, StageIndex) * Top_LeftLimitWall(I)
                 Next
             End If
             If bIncludeF Then
                 For I = 0 To imax
-                    BaseWall.RES.P(I, StageIndex) = CompartmentTypeAfterChanging(I) * BaseWall.RES.P(I, StageIndex) * Bottom_LeftLimitWall(I)
+                    BaseWall.RES.Pressure(I, StageIndex) = CompartmentTypeAfterChanging(I) * BaseWall.RES.Pressure(I, StageIndex) * Bottom_LeftLimitWall(I)
                 Next
             End If
         End Sub

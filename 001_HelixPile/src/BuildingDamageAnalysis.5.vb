@@ -252,8 +252,8 @@ Partial Module BuildingDamageAnalysis
                 BuildingDistAllow = BinaryResources.GetDouble(60)
                 BuildingAngleAllow = BinaryResources.GetDouble(60)
             End If
-            Dim ZoneCenterX As Double = wDLN.Walls(ZoneCount).S(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X
-            Dim ZoneRadius As Double = wDLN.Walls(ZoneCount).S(BinaryResources.GetInt(1)).GetRightXLimit
+            Dim ZoneCenterX As Double = wDLN.Walls(ZoneCount).Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X
+            Dim ZoneRadius As Double = wDLN.Walls(ZoneCount).Stages(BinaryResources.GetInt(1)).GetRightXLimit
             If DrawContents Then
                 For Each TRN In Me.Triangles
                     If TRN.Surcharge IsNot Nothing And TRN.TYPE = BinaryResources.GetInt(1) Then
@@ -303,8 +303,8 @@ Partial Module BuildingDamageAnalysis
                 BuildingDistAllow = BinaryResources.GetDouble(60)
                 BuildingAngleAllow = BinaryResources.GetDouble(60)
             End If
-            Dim ZoneCenterX As Double = wDLN.Walls(ZoneArray).S(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X
-            Dim ZoneRadius As Double = wDLN.Walls(ZoneArray).S(BinaryResources.GetInt(1)).GetRightXLimit
+            Dim ZoneCenterX As Double = wDLN.Walls(ZoneArray).Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X
+            Dim ZoneRadius As Double = wDLN.Walls(ZoneArray).Stages(BinaryResources.GetInt(1)).GetRightXLimit
 
             If DrawContents Then
                 Dim QxPoint(BinaryResources.GetInt(0) - 1), XSch(BinaryResources.GetInt(0) - 1), qnet(BinaryResources.GetInt(0) - 1), ZX(BinaryResources.GetInt(0) - 1), GammaX(BinaryResources.GetInt(0) - 1) As Double
@@ -360,8 +360,8 @@ Partial Module BuildingDamageAnalysis
                 BuildingDistAllow = BinaryResources.GetDouble(60)
                 BuildingAngleAllow = BinaryResources.GetDouble(60)
             End If
-            Dim ZoneCenterX As Double = wDLN.Walls(ZoneArray).S(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X
-            Dim ZoneRadius As Double = wDLN.Walls(ZoneArray).S(BinaryResources.GetInt(1)).GetRightXLimit
+            Dim ZoneCenterX As Double = wDLN.Walls(ZoneArray).Stages(BinaryResources.GetInt(1)).LeftSurface(BinaryResources.GetInt(1)).X
+            Dim ZoneRadius As Double = wDLN.Walls(ZoneArray).Stages(BinaryResources.GetInt(1)).GetRightXLimit
 
             If DrawContents Then
                 Dim QzPoint(BinaryResources.GetInt(0) - 1), XSch(BinaryResources.GetInt(0) - 1), qnet(BinaryResources.GetInt(0) - 1), ZX(BinaryResources.GetInt(0) - 1), GammaX(BinaryResources.GetInt(0) - 1) As Double
@@ -391,7 +391,7 @@ Partial Module BuildingDamageAnalysis
                 For Each AWall In Me.Walls
                     Dim AllowanceAtPoint_NotWhiteOut As SlabReinforcement.SlabPoint = AWall.Foot.ReturnTransformedCenterCoord(wDLN.MyWall(BinaryResources.GetInt(1)).X, wDLN.MyWall(BinaryResources.GetInt(1)).Y, wDLN.AngleFromY, StageCount)
                     Dim LF1 As Double = FootingLoadFactors.LoadFactor_Footing(StageCount, AWall.Foot, -1, wDLN, DispTable, DiagramType, SpringOrDampIter, logline, suppZoneIndex, calcSlope, calcThres, AllowanceAtPoint_NotWhiteOut.X)
-                    SurchargeSX = FootingModule.Calculate_SZ_Footing_AtPoint(StageCount, AWall.Foot, xp, yp, ZP, Layerloc, wDLN.Walls(BinaryResources.GetInt(1)).S(MaxStageCount), wDLN.Walls(BinaryResources.GetInt(1)).MyWall, wDLN,
+                    SurchargeSX = FootingModule.Calculate_SZ_Footing_AtPoint(StageCount, AWall.Foot, xp, yp, ZP, Layerloc, wDLN.Walls(BinaryResources.GetInt(1)).Stages(MaxStageCount), wDLN.Walls(BinaryResources.GetInt(1)).MyWall, wDLN,
                                                                     uzdmin)
                     Qz += SurchargeSX
                 Next

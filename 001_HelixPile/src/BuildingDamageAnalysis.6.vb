@@ -311,7 +311,7 @@ Partial Module BuildingDamageAnalysis
             Dim xR As Double = FEMAnalysis.ProjectInfo.Left
             Dim xL As Double = FEMAnalysis.ProjectInfo.Right
 
-            Dim PressureFactorValue As Double = ReturnLoadFactorSimpleFE(FEMAnalysis.Walls(0).S(i), LC, UserCodeIndex)
+            Dim PressureFactorValue As Double = ReturnLoadFactorSimpleFE(FEMAnalysis.Walls(0).Stages(i), LC, UserCodeIndex)
             Dim RI() As Double
 
             'FIND TRIANGLE INTERSECTED

@@ -86,139 +86,139 @@ Partial Module CalculationModule
                     If (WallestToUpdate < 0) = False Or UpdateWallCheckboxes Then
                         Select Case ItemUpdateOption
                             Case BinaryResources.GetInt(78)
-                                x.Walls(iWall).S(iStage).UseWallKaC = Lock_or_Unlock
+                                x.Walls(iWall).Stages(iStage).UseWallKaC = Lock_or_Unlock
                             Case BinaryResources.GetInt(79)
-                                x.Walls(iWall).S(iStage).UseWallKpC = Lock_or_Unlock
+                                x.Walls(iWall).Stages(iStage).UseWallKpC = Lock_or_Unlock
                         End Select
                     End If
                     If IndexWallToLock = 0 Or IndexWallToLock = BinaryResources.GetInt(3) Then
                         If (ItemUpdateOption < 0) = False And (ItemUpdateOption > 6) = False Or ItemUpdateOption = BinaryResources.GetInt(295) Or ItemUpdateOption = BinaryResources.GetInt(379) Or ItemUpdateOption = BinaryResources.GetInt(405) Then
                             Select Case ItemUpdateOption
                                 Case 0
-                                    x.Walls(iWall).S(iStage).h = 0
+                                    x.Walls(iWall).Stages(iStage).h = 0
                                 Case 1
-                                    x.Walls(iWall).S(iStage).h = 1
+                                    x.Walls(iWall).Stages(iStage).h = 1
                                 Case 2
-                                    x.Walls(iWall).S(iStage).h = BinaryResources.GetInt(3)
+                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(3)
                                 Case 3
-                                    x.Walls(iWall).S(iStage).h = BinaryResources.GetInt(2)
+                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(2)
                                 Case 4
-                                    x.Walls(iWall).S(iStage).h = BinaryResources.GetInt(16)
+                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(16)
                                 Case 5
-                                    x.Walls(iWall).S(iStage).h = BinaryResources.GetInt(15)
+                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(15)
                                 Case 6
-                                    x.Walls(iWall).S(iStage).h = 6
+                                    x.Walls(iWall).Stages(iStage).h = 6
                                 Case BinaryResources.GetInt(295)
-                                    x.Walls(iWall).S(iStage).h = BinaryResources.GetInt(19)
+                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(19)
                                 Case BinaryResources.GetInt(379)
-                                    x.Walls(iWall).S(iStage).h = BinaryResources.GetInt(20)
+                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(20)
                                 Case BinaryResources.GetInt(405)
-                                    x.Walls(iWall).S(iStage).h = BinaryResources.GetInt(23)
+                                    x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(23)
                             End Select
                         End If
                         If ItemUpdateOption = BinaryResources.GetInt(290) Then
-                            x.Walls(iWall).S(iStage).h = BinaryResources.GetInt(18)
+                            x.Walls(iWall).Stages(iStage).h = BinaryResources.GetInt(18)
                         End If
                         If ItemUpdateOption = BinaryResources.GetInt(18) Then
-                            x.Walls(iWall).S(iStage).UseWallFRA = Lock_or_Unlock
+                            x.Walls(iWall).Stages(iStage).UseWallFRA = Lock_or_Unlock
                         End If
 
                         If (ItemUpdateOption < BinaryResources.GetInt(19)) = False And (ItemUpdateOption > BinaryResources.GetInt(22)) = False Then
                             Select Case ItemUpdateOption
                                 Case BinaryResources.GetInt(19)
-                                    x.Walls(iWall).S(iStage).ao = 1
+                                    x.Walls(iWall).Stages(iStage).ao = 1
                                 Case BinaryResources.GetInt(19) + 1
-                                    x.Walls(iWall).S(iStage).ao = 0
+                                    x.Walls(iWall).Stages(iStage).ao = 0
                                 Case BinaryResources.GetInt(19) + 2
-                                    x.Walls(iWall).S(iStage).ao = BinaryResources.GetInt(3)
+                                    x.Walls(iWall).Stages(iStage).ao = BinaryResources.GetInt(3)
                                 Case BinaryResources.GetInt(19) + 3
-                                    x.Walls(iWall).S(iStage).ao = BinaryResources.GetInt(2)
+                                    x.Walls(iWall).Stages(iStage).ao = BinaryResources.GetInt(2)
                             End Select
                         End If
 
-                        If ItemUpdateOption = BinaryResources.GetInt(342) Then x.Walls(iWall).S(iStage).ao = BinaryResources.GetInt(15)
-                        If ItemUpdateOption = BinaryResources.GetInt(288) Then x.Walls(iWall).S(iStage).ao = BinaryResources.GetInt(16)
-                        If ItemUpdateOption = BinaryResources.GetInt(286) Then x.Walls(iWall).S(iStage).fx.ConsiderArching = Lock_or_Unlock
-                        If ItemUpdateOption = BinaryResources.GetInt(291) Then x.Walls(iWall).S(iStage).aw = Lock_or_Unlock
-                        If ItemUpdateOption = BinaryResources.GetInt(285) Then x.Walls(iWall).S(iStage).ak = Lock_or_Unlock
-                        If ItemUpdateOption = BinaryResources.GetInt(363) Then x.Walls(iWall).S(iStage).at = Lock_or_Unlock
-                        If ItemUpdateOption = BinaryResources.GetInt(23) Then x.Walls(iWall).S(iStage).UseWallFRP = Lock_or_Unlock
+                        If ItemUpdateOption = BinaryResources.GetInt(342) Then x.Walls(iWall).Stages(iStage).ao = BinaryResources.GetInt(15)
+                        If ItemUpdateOption = BinaryResources.GetInt(288) Then x.Walls(iWall).Stages(iStage).ao = BinaryResources.GetInt(16)
+                        If ItemUpdateOption = BinaryResources.GetInt(286) Then x.Walls(iWall).Stages(iStage).fx.ConsiderArching = Lock_or_Unlock
+                        If ItemUpdateOption = BinaryResources.GetInt(291) Then x.Walls(iWall).Stages(iStage).aw = Lock_or_Unlock
+                        If ItemUpdateOption = BinaryResources.GetInt(285) Then x.Walls(iWall).Stages(iStage).ak = Lock_or_Unlock
+                        If ItemUpdateOption = BinaryResources.GetInt(363) Then x.Walls(iWall).Stages(iStage).at = Lock_or_Unlock
+                        If ItemUpdateOption = BinaryResources.GetInt(23) Then x.Walls(iWall).Stages(iStage).UseWallFRP = Lock_or_Unlock
                         If (ItemUpdateOption < BinaryResources.GetInt(24)) = False And (ItemUpdateOption > BinaryResources.GetInt(27)) = False Or ItemUpdateOption = BinaryResources.GetInt(331) Or ItemUpdateOption = BinaryResources.GetInt(376) Or ItemUpdateOption = BinaryResources.GetInt(344) Or ItemUpdateOption = BinaryResources.GetInt(305) Then
                             Select Case ItemUpdateOption
-                                Case BinaryResources.GetInt(24) : x.Walls(0).S(iStage).c.Mode = 1
-                                Case BinaryResources.GetInt(24) + 1 : x.Walls(0).S(iStage).c.Mode = BinaryResources.GetInt(3)
-                                Case BinaryResources.GetInt(24) + 2 : x.Walls(0).S(iStage).c.Mode = BinaryResources.GetInt(2)
-                                Case BinaryResources.GetInt(24) + 3 : x.Walls(0).S(iStage).c.Mode = BinaryResources.GetInt(15)
-                                Case BinaryResources.GetInt(331) : x.Walls(0).S(iStage).c.Mode = BinaryResources.GetInt(16)
-                                Case BinaryResources.GetInt(376) : x.Walls(0).S(iStage).c.Mode = 6
-                                Case BinaryResources.GetInt(344) : x.Walls(0).S(iStage).c.Mode = BinaryResources.GetInt(18)
-                                Case BinaryResources.GetInt(305) : x.Walls(0).S(iStage).c.Mode = BinaryResources.GetInt(19)
+                                Case BinaryResources.GetInt(24) : x.Walls(0).Stages(iStage).c.Mode = 1
+                                Case BinaryResources.GetInt(24) + 1 : x.Walls(0).Stages(iStage).c.Mode = BinaryResources.GetInt(3)
+                                Case BinaryResources.GetInt(24) + 2 : x.Walls(0).Stages(iStage).c.Mode = BinaryResources.GetInt(2)
+                                Case BinaryResources.GetInt(24) + 3 : x.Walls(0).Stages(iStage).c.Mode = BinaryResources.GetInt(15)
+                                Case BinaryResources.GetInt(331) : x.Walls(0).Stages(iStage).c.Mode = BinaryResources.GetInt(16)
+                                Case BinaryResources.GetInt(376) : x.Walls(0).Stages(iStage).c.Mode = 6
+                                Case BinaryResources.GetInt(344) : x.Walls(0).Stages(iStage).c.Mode = BinaryResources.GetInt(18)
+                                Case BinaryResources.GetInt(305) : x.Walls(0).Stages(iStage).c.Mode = BinaryResources.GetInt(19)
                             End Select
                             If x.GetNumberOfWalls > 0 Then
                                 For i = 1 To x.GetNumberOfWalls
-                                    x.Walls(i).S(iStage).c.Mode = x.Walls(0).S(iStage).c.Mode
+                                    x.Walls(i).Stages(iStage).c.Mode = x.Walls(0).Stages(iStage).c.Mode
                                 Next
                             End If
                         End If
 
                         If ItemUpdateOption = BinaryResources.GetInt(396) Then
-                            x.Walls(iWall).S(iStage).UseNetWaterForceMethod = Lock_or_Unlock
+                            x.Walls(iWall).Stages(iStage).UseNetWaterForceMethod = Lock_or_Unlock
                         End If
 
-                        If ItemUpdateOption = BinaryResources.GetInt(1086) Then x.Walls(iWall).S(iStage).an = BinaryResources.GetInt(3)
-                        If ItemUpdateOption = BinaryResources.GetInt(364) Then x.Walls(iWall).S(iStage).an = BinaryResources.GetInt(15)
-                        If ItemUpdateOption = BinaryResources.GetInt(297) Then x.Walls(iWall).S(iStage).an = BinaryResources.GetInt(16)
-                        If ItemUpdateOption = BinaryResources.GetInt(410) Then x.Walls(iWall).S(iStage).an = 6
-                        If ItemUpdateOption = BinaryResources.GetInt(350) Then x.Walls(iWall).S(iStage).cd = Lock_or_Unlock
-                        If ItemUpdateOption = BinaryResources.GetInt(389) Then x.Walls(iWall).S(iStage).Calculate_AxialGEO = Lock_or_Unlock
-                        If ItemUpdateOption = BinaryResources.GetInt(359) Then x.Walls(iWall).S(iStage).ce = Lock_or_Unlock
+                        If ItemUpdateOption = BinaryResources.GetInt(1086) Then x.Walls(iWall).Stages(iStage).an = BinaryResources.GetInt(3)
+                        If ItemUpdateOption = BinaryResources.GetInt(364) Then x.Walls(iWall).Stages(iStage).an = BinaryResources.GetInt(15)
+                        If ItemUpdateOption = BinaryResources.GetInt(297) Then x.Walls(iWall).Stages(iStage).an = BinaryResources.GetInt(16)
+                        If ItemUpdateOption = BinaryResources.GetInt(410) Then x.Walls(iWall).Stages(iStage).an = 6
+                        If ItemUpdateOption = BinaryResources.GetInt(350) Then x.Walls(iWall).Stages(iStage).cd = Lock_or_Unlock
+                        If ItemUpdateOption = BinaryResources.GetInt(389) Then x.Walls(iWall).Stages(iStage).Calculate_AxialGEO = Lock_or_Unlock
+                        If ItemUpdateOption = BinaryResources.GetInt(359) Then x.Walls(iWall).Stages(iStage).ce = Lock_or_Unlock
                         If ItemUpdateOption = BinaryResources.GetInt(28) Then
-                            x.Walls(iWall).S(iStage).EQ_Use = Lock_or_Unlock
+                            x.Walls(iWall).Stages(iStage).EQ_Use = Lock_or_Unlock
                             If x.GetNumberOfWalls > 0 Then
                                 For i = 0 To x.GetNumberOfWalls
-                                    x.Walls(i).S(iStage).EQ_Use = Lock_or_Unlock
+                                    x.Walls(i).Stages(iStage).EQ_Use = Lock_or_Unlock
                                 Next
                             End If
                         End If
-                        If ItemUpdateOption = BinaryResources.GetInt(14) Then x.Walls(iWall).S(iStage).g = Lock_or_Unlock
+                        If ItemUpdateOption = BinaryResources.GetInt(14) Then x.Walls(iWall).Stages(iStage).g = Lock_or_Unlock
                         If ItemUpdateOption = BinaryResources.GetInt(66) Then x.Auto_Redesign_Supports = Lock_or_Unlock
                         Dim AccLat As Integer = BinaryResources.GetInt(72)
                         If (ItemUpdateOption < AccLat) = False And (ItemUpdateOption > AccLat + BinaryResources.GetInt(3)) = False Then
                             Select Case ItemUpdateOption
                                 Case AccLat
-                                    x.Walls(iWall).S(iStage).l = 0
+                                    x.Walls(iWall).Stages(iStage).l = 0
                                 Case AccLat + 1
-                                    x.Walls(iWall).S(iStage).l = BinaryResources.GetInt(3)
+                                    x.Walls(iWall).Stages(iStage).l = BinaryResources.GetInt(3)
                                 Case AccLat + BinaryResources.GetInt(3)
-                                    x.Walls(iWall).S(iStage).l = 1
+                                    x.Walls(iWall).Stages(iStage).l = 1
                             End Select
                         End If
-                        If ItemUpdateOption = BinaryResources.GetInt(364) Then x.Walls(iWall).S(iStage).l = BinaryResources.GetInt(15)
-                        If ItemUpdateOption = BinaryResources.GetInt(257) Then x.Walls(iWall).S(iStage).l = BinaryResources.GetInt(2)
+                        If ItemUpdateOption = BinaryResources.GetInt(364) Then x.Walls(iWall).Stages(iStage).l = BinaryResources.GetInt(15)
+                        If ItemUpdateOption = BinaryResources.GetInt(257) Then x.Walls(iWall).Stages(iStage).l = BinaryResources.GetInt(2)
                         If ItemUpdateOption = BinaryResources.GetInt(75) Then
                             If Lock_or_Unlock Then
-                                x.Walls(iWall).S(iStage).an = 1
+                                x.Walls(iWall).Stages(iStage).an = 1
                             Else
-                                x.Walls(iWall).S(iStage).an = 0
+                                x.Walls(iWall).Stages(iStage).an = 0
                             End If
                         End If
                         If ItemUpdateOption = BinaryResources.GetInt(76) Then
                             If Lock_or_Unlock Then
-                                x.Walls(iWall).S(iStage).an = BinaryResources.GetInt(2)
+                                x.Walls(iWall).Stages(iStage).an = BinaryResources.GetInt(2)
                             Else
-                                x.Walls(iWall).S(iStage).an = 0
+                                x.Walls(iWall).Stages(iStage).an = 0
                             End If
                         End If
 
-                        If ItemUpdateOption = BinaryResources.GetInt(43) Then x.Walls(iWall).S(iStage).Use_UserTiebackGEOFS = Lock_or_Unlock
-                        If ItemUpdateOption = BinaryResources.GetInt(256) Then x.Walls(iWall).S(iStage).ey = ItemToUpdate_Value
+                        If ItemUpdateOption = BinaryResources.GetInt(43) Then x.Walls(iWall).Stages(iStage).Use_UserTiebackGEOFS = Lock_or_Unlock
+                        If ItemUpdateOption = BinaryResources.GetInt(256) Then x.Walls(iWall).Stages(iStage).ey = ItemToUpdate_Value
 
                         Select Case ItemUpdateOption
-                            Case BinaryResources.GetInt(54) : x.Walls(iWall).S(iStage).fp = 1
-                            Case BinaryResources.GetInt(54) + 1 : x.Walls(iWall).S(iStage).fp = 0
-                            Case BinaryResources.GetInt(54) + 2 : x.Walls(iWall).S(iStage).fp = BinaryResources.GetInt(3)
-                            Case BinaryResources.GetInt(54) + 3 : x.Walls(iWall).S(iStage).fp = BinaryResources.GetInt(2)
-                            Case BinaryResources.GetInt(54) + 4 : x.Walls(iWall).S(iStage).fp = BinaryResources.GetInt(15)
+                            Case BinaryResources.GetInt(54) : x.Walls(iWall).Stages(iStage).fp = 1
+                            Case BinaryResources.GetInt(54) + 1 : x.Walls(iWall).Stages(iStage).fp = 0
+                            Case BinaryResources.GetInt(54) + 2 : x.Walls(iWall).Stages(iStage).fp = BinaryResources.GetInt(3)
+                            Case BinaryResources.GetInt(54) + 3 : x.Walls(iWall).Stages(iStage).fp = BinaryResources.GetInt(2)
+                            Case BinaryResources.GetInt(54) + 4 : x.Walls(iWall).Stages(iStage).fp = BinaryResources.GetInt(15)
                         End Select
                     End If
 
@@ -226,55 +226,55 @@ Partial Module CalculationModule
 
                     If ItemUpdateOption = BinaryResources.GetInt(67) Then
                         For i = 0 To x.GetNumberOfStages
-                            x.Walls(0).S(i).jf = Lock_or_Unlock
+                            x.Walls(0).Stages(i).jf = Lock_or_Unlock
                             If x.GetNumberOfWalls > 0 Then
                                 For j = 1 To x.GetNumberOfWalls
-                                    x.Walls(j).S(i).jf = x.Walls(0).S(i).jf
+                                    x.Walls(j).Stages(i).jf = x.Walls(0).Stages(i).jf
                                 Next
                             End If
                         Next
                     End If
                     If ItemUpdateOption = BinaryResources.GetInt(68) Then
                         For j = 0 To x.GetNumberOfWalls
-                            x.Walls(j).S(iStage).jg = Lock_or_Unlock
+                            x.Walls(j).Stages(iStage).jg = Lock_or_Unlock
                         Next
                     End If
                     If (ItemUpdateOption < BinaryResources.GetInt(69)) = False And (ItemUpdateOption > BinaryResources.GetInt(71)) = False Then
                         Select Case ItemUpdateOption
                             Case BinaryResources.GetInt(69)
-                                x.Walls(0).S(iStage).UndrainedAnalysis = 1
+                                x.Walls(0).Stages(iStage).UndrainedAnalysis = 1
                             Case BinaryResources.GetInt(69) + 1
-                                x.Walls(0).S(iStage).UndrainedAnalysis = 0
+                                x.Walls(0).Stages(iStage).UndrainedAnalysis = 0
                             Case BinaryResources.GetInt(69) + 2
-                                x.Walls(0).S(iStage).UndrainedAnalysis = BinaryResources.GetInt(3)
+                                x.Walls(0).Stages(iStage).UndrainedAnalysis = BinaryResources.GetInt(3)
                         End Select
                         If x.GetNumberOfWalls > 0 Then
                             For j = 1 To x.GetNumberOfWalls
-                                x.Walls(j).S(iStage).UndrainedAnalysis = x.Walls(0).S(iStage).UndrainedAnalysis
+                                x.Walls(j).Stages(iStage).UndrainedAnalysis = x.Walls(0).Stages(iStage).UndrainedAnalysis
                             Next
                         End If
                         If UnitConversions.IsCalculated Then
-                            SummaryTableBuilder.ResetCalculated(x.Walls(0).S, 0, True)
+                            SummaryTableBuilder.ResetCalculated(x.Walls(0).Stages, 0, True)
                         End If
                     End If
                     If ItemUpdateOption = BinaryResources.GetInt(77) Then
-                        x.Walls(iWall).S(iStage).fc.UseWedgeOptimization = Lock_or_Unlock
+                        x.Walls(iWall).Stages(iStage).fc.UseWedgeOptimization = Lock_or_Unlock
                     End If
                     If ItemUpdateOption = BinaryResources.GetInt(80) Then
-                        x.Walls(iWall).S(iStage).c.UseLining = Lock_or_Unlock
+                        x.Walls(iWall).Stages(iStage).c.UseLining = Lock_or_Unlock
 
-                        K = Math.Max(x.Walls(iWall).S(iStage).c.a, x.Walls(iWall).S(iStage).c.Z)
-                        x.Walls(iWall).S(iStage).c.a = K
-                        x.Walls(iWall).S(iStage).c.Z = K
-                        x.Walls(iWall).S(iStage).c.Type = BinaryResources.GetInt(3)
+                        K = Math.Max(x.Walls(iWall).Stages(iStage).c.a, x.Walls(iWall).Stages(iStage).c.Z)
+                        x.Walls(iWall).Stages(iStage).c.a = K
+                        x.Walls(iWall).Stages(iStage).c.Z = K
+                        x.Walls(iWall).Stages(iStage).c.Type = BinaryResources.GetInt(3)
 
                     End If
 
                     If ItemUpdateOption = BinaryResources.GetInt(81) Then
-                        x.Walls(iWall).S(iStage).IncludeWallFrictionForClays = Lock_or_Unlock
+                        x.Walls(iWall).Stages(iStage).IncludeWallFrictionForClays = Lock_or_Unlock
                     End If
 
-                    If ItemUpdateOption = BinaryResources.GetInt(82) Then x.Walls(iWall).S(iStage).SlopeCharacterize = ItemToUpdate_Value
+                    If ItemUpdateOption = BinaryResources.GetInt(82) Then x.Walls(iWall).Stages(iStage).SlopeCharacterize = ItemToUpdate_Value
                 Next
             Next
 
@@ -337,7 +337,7 @@ Partial Module CalculationModule
 
             For j = StartWallToChange To StopWallToChange
                 For i = StartStageToChange To StopStageToChange
-                    MyDS.Walls(j).S(i).im = ItemUpdateOption
+                    MyDS.Walls(j).Stages(i).im = ItemUpdateOption
 
                 Next
             Next
@@ -391,10 +391,10 @@ Partial Module CalculationModule
 
             For iStage = iStartStage To iStopStage
                 For iWall = 0 To MyDS.GetNumberOfWalls
-                    MyDS.Walls(iWall).S(iStage).[in] = PerformConsolidation
+                    MyDS.Walls(iWall).Stages(iStage).[in] = PerformConsolidation
                     If PerformConsolidation Then
-                        MyDS.Walls(iWall).S(iStage).ga = BinaryResources.GetInt(2)
-                        MyDS.Walls(iWall).S(iStage).io = False
+                        MyDS.Walls(iWall).Stages(iStage).ga = BinaryResources.GetInt(2)
+                        MyDS.Walls(iWall).Stages(iStage).io = False
                     End If
                 Next
             Next
@@ -409,7 +409,7 @@ Partial Module CalculationModule
 
             Dim nStages As Integer = MyDS.GetNumberOfStages
             Dim nWalls = MyDS.GetNumberOfWalls
-            Dim L_UpperPhreaticLevel = MyDS.Walls(nWalls).S(nStages).b(MyDS.Walls(nWalls).S(nStages).b.GetUpperBound(0)).Y - STA
+            Dim L_UpperPhreaticLevel = MyDS.Walls(nWalls).Stages(nStages).b(MyDS.Walls(nWalls).Stages(nStages).b.GetUpperBound(0)).Y - STA
 
             Dim WaterRangeElev As New List(Of Double)
             Dim ELColorThisRange, ELFilteredIRange As New List(Of Double)
@@ -454,8 +454,8 @@ Partial Module CalculationModule
             Dim imax As Integer
             Dim pi As Integer
             For iStage = 0 To nStages
-                imax = MyDS.Walls(nWalls).S(iStage).b.GetUpperBound(0)
-                MyDS.Walls(nWalls).S(iStage).b(imax).X = MyDS.Walls(nWalls).MyWall.X + Phreaticlevel
+                imax = MyDS.Walls(nWalls).Stages(iStage).b.GetUpperBound(0)
+                MyDS.Walls(nWalls).Stages(iStage).b(imax).X = MyDS.Walls(nWalls).MyWall.X + Phreaticlevel
 
             Next
 
@@ -464,24 +464,24 @@ Partial Module CalculationModule
             nWalls = MyDS.GetNumberOfWalls
 
             'set the level to the one just created
-            MyDS.Walls(nWalls).MyWall.Top = MyDS.Walls(nWalls).S(nStages).GetSurfaceELleft
+            MyDS.Walls(nWalls).MyWall.Top = MyDS.Walls(nWalls).Stages(nStages).GetSurfaceELleft
             MyDS.Walls(nWalls).MyWall.L = L
             For pi = 0 To nStages
-                SetSurfaceLevelRight(MyDS, MyDS.Walls(nWalls).S(pi).GetSurfaceELleft, pi, nWalls, x, True)
+                SetSurfaceLevelRight(MyDS, MyDS.Walls(nWalls).Stages(pi).GetSurfaceELleft, pi, nWalls, x, True)
             Next
             For pi = 0 To nStages
-                MyDS.Walls(nWalls).S(pi).c.Z = MyDS.Walls(nWalls - 1).S(pi).c.a
-                MyDS.Walls(nWalls).S(pi).c.a = MyDS.Walls(nWalls - 1).S(pi).c.a
+                MyDS.Walls(nWalls).Stages(pi).c.Z = MyDS.Walls(nWalls - 1).Stages(pi).c.a
+                MyDS.Walls(nWalls).Stages(pi).c.a = MyDS.Walls(nWalls - 1).Stages(pi).c.a
             Next
 
             AddTiebacksAndStagesToWall(x, MyDS, iWall, nWalls, STA _
                                     , nStages, ELFilteredIRange, WaterRangeElev, ELColorThisRange, FilteredColorRange, TieBackAtSteps, NumberOfTiebacks)
 
             For iStage = 0 To nStages
-                MyDS.Walls(nWalls).S(iStage).fa = False
+                MyDS.Walls(nWalls).Stages(iStage).fa = False
             Next
             'set water table on every column
-            SetWaterTablesTieredWalls(MyDS, MyDS.Walls(0).S(0).c.Z)
+            SetWaterTablesTieredWalls(MyDS, MyDS.Walls(0).Stages(0).c.Z)
 
         End Sub
 
@@ -496,15 +496,15 @@ Partial Module CalculationModule
             If Not SurfBarrierRangeElev.Count = 0 Then 'no stages added if no barrier ranges are added
                 Dim kF As Integer = -1
                 Dim ub = SurfBarrierRangeElev.Count - 1
-                Dim SimulationElev As Double = MyDS.Walls(nWalls - 1).S(nMyStages).c.a
+                Dim SimulationElev As Double = MyDS.Walls(nWalls - 1).Stages(nMyStages).c.a
                 For ip = 0 To ELFilteredIRange.Count - 1
                     MyDS.AddStage(x, "")
                     nMyStages = MyDS.GetNumberOfStages
                     If NumberOfTiebacks = 1 Then
                         SetSurfaceLevelRight(MyDS, ELFilteredIRange(ip), nMyStages, nWalls, x, True)
                         SetWaterLevelMultWalls(MyDS, -1, nMyStages, SimulationElev, False, nWalls)
-                        MyDS.Walls(nWalls).S(nMyStages).c.Z = SimulationElev
-                        MyDS.Walls(nWalls - 1).S(nMyStages).c.a = SimulationElev
+                        MyDS.Walls(nWalls).Stages(nMyStages).c.Z = SimulationElev
+                        MyDS.Walls(nWalls - 1).Stages(nMyStages).c.a = SimulationElev
                     End If
                     kF = kF + 1
                     If kF <= ub Then
@@ -524,10 +524,10 @@ Partial Module CalculationModule
 
             For iStage = 0 To MyDS.GetNumberOfStages
                 For iWall = 1 To MyDS.GetNumberOfWalls
-                    Dim Ek = MyDS.Walls(iWall).S(iStage).GetSurfaceELleft
-                    Dim Ep = MyDS.Walls(iWall).S(iStage).GetSurfaceELright
-                    MyDS.Walls(iWall).S(iStage).c.Z = Math.Min(Ek, STA)
-                    MyDS.Walls(iWall).S(iStage).c.a = Math.Min(Ep, STA)
+                    Dim Ek = MyDS.Walls(iWall).Stages(iStage).GetSurfaceELleft
+                    Dim Ep = MyDS.Walls(iWall).Stages(iStage).GetSurfaceELright
+                    MyDS.Walls(iWall).Stages(iStage).c.Z = Math.Min(Ek, STA)
+                    MyDS.Walls(iWall).Stages(iStage).c.a = Math.Min(Ep, STA)
 
                 Next
             Next

@@ -127,13 +127,13 @@ Partial Module CalculationModule
             'check if there is initial stage Exist on Surface Line
             'else create one
 
-            If MyProject.Walls(0).S Is Nothing Then
+            If MyProject.Walls(0).Stages Is Nothing Then
                 isMissing = True
-            ElseIf MyProject.Walls(0).S.Count = 0 Then
+            ElseIf MyProject.Walls(0).Stages.Count = 0 Then
                 isMissing = True
-            ElseIf MyProject.Walls(0).S(0).LeftSurface Is Nothing Then
+            ElseIf MyProject.Walls(0).Stages(0).LeftSurface Is Nothing Then
                 isMissing = True
-            ElseIf MyProject.Walls(0).S(0).LeftSurface.GetUpperBound(0) < 0 Then
+            ElseIf MyProject.Walls(0).Stages(0).LeftSurface.GetUpperBound(0) < 0 Then
                 isMissing = True
             End If
             If isMissing Then
@@ -161,12 +161,12 @@ Partial Module CalculationModule
                     isMissing = True
 
                 End If
-                MyProject.Walls(0).S.Add(myNewSurfaceLine)
+                MyProject.Walls(0).Stages.Add(myNewSurfaceLine)
             End If
 
 
             'setup
-            Dim Initial_top_elevation = MyProject.Walls(0).S(0).GetSurfaceELleft
+            Dim Initial_top_elevation = MyProject.Walls(0).Stages(0).GetSurfaceELleft
 
             If MyBwdata.SubGradeElevationMode = 1 Then Initial_top_elevation = MyBwdata.SubgradeElevation
             Dim mydimention = Math.Max(MyBwdata.TOP_EL, MyBwdata.WallTopEL) - Initial_top_elevation
@@ -202,32 +202,32 @@ Partial Module CalculationModule
 
                 MyIntialtProject.AddStage(MyProjectInfo, "")
                 Dim MyPreviousSeattlineIndex = MyIntialtProject.GetNumberOfStages
-                MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.DesignMethod = 24 'hausser
-                MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.Side = 0
-                MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.WaveType = 0
-                MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.FootingOption = 0
-                MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.Hdesign_Option = 2 ' Irregular
-                MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.WaveLengthMethod = 3 'set Tmax
-                MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.ArmorOption = 0
+                MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.DesignMethod = 24 'hausser
+                MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.Side = 0
+                MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.WaveType = 0
+                MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.FootingOption = 0
+                MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.Hdesign_Option = 2 ' Irregular
+                MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.WaveLengthMethod = 3 'set Tmax
+                MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.ArmorOption = 0
                 If MyBwdata.ArmorLayers.Count > 0 Then
-                    MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.ArmorType = MyBwdata.ArmorLayers(0).ArmorType
+                    MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.ArmorType = MyBwdata.ArmorLayers(0).ArmorType
                 End If
-                Dim FRM_WaveOptions As New HelixPile.FRM_WaveOptions(MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings)
+                Dim FRM_WaveOptions As New HelixPile.FRM_WaveOptions(MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings)
 
-                If (MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.H1_3 = 0 Or MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.H1_10 = 0) Then
+                If (MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.H1_3 = 0 Or MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.H1_10 = 0) Then
                     MsgBox("", MsgBoxStyle.OkOnly, UnitConversions.AppTitle & "")
-                    MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.DesignMethod = 0
+                    MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.DesignMethod = 0
                 End If
 
-                If (MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.DesignMethod = 24) Then
+                If (MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.DesignMethod = 24) Then
 
                     If MsgBox("", MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton1, UnitConversions.AppTitle & "") =
                      MsgBoxResult.Yes Then
                         MyIntialtProject.AddStage(MyProjectInfo, "")
                         MyPreviousSeattlineIndex = MyIntialtProject.GetNumberOfStages
-                        MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.WaveType = 1 'regular
+                        MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.WaveType = 1 'regular
 
-                        MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).WaveSettings.WaveTypeLeft = 1 ' regular
+                        MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).WaveSettings.WaveTypeLeft = 1 ' regular
                         MyIntialtProject.Anchorages = New List(Of StageOperations.StageSetting)
                         StageOperations.StageSetting.AddOnlyIfDoesNotExistForStage(MyIntialtProject.Anchorages, MyPreviousSeattlineIndex, MyIntialtProject.Supports(0))
                         With MyIntialtProject.Anchorages(0)
@@ -237,9 +237,9 @@ Partial Module CalculationModule
 
                             .Search.AUTO_XLmin = RightEnd - auto_dist
                             .Search.AUTO_XLmax = RightEnd + auto_dist / 10
-                            .Search.AUTO_XRmax = MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).GetSurfaceELleftX
-                            Dim registrationRightNumber = MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).LeftSurface.GetUpperBound(0)
-                            .Search.AUTO_XRmin = MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).LeftSurface(registrationRightNumber - 1).X
+                            .Search.AUTO_XRmax = MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).GetSurfaceELleftX
+                            Dim registrationRightNumber = MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).LeftSurface.GetUpperBound(0)
+                            .Search.AUTO_XRmin = MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).LeftSurface(registrationRightNumber - 1).X
 
                         End With
 
@@ -249,8 +249,8 @@ Partial Module CalculationModule
                     MsgBoxResult.Yes Then
                     MyIntialtProject.AddStage(MyProjectInfo, "")
                     MyPreviousSeattlineIndex = MyIntialtProject.GetNumberOfStages
-                    MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).EQ_ax = BinaryResources.GetDouble(2816)
-                    MyIntialtProject.Walls(0).S(MyPreviousSeattlineIndex).EQ_Use = True
+                    MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).EQ_ax = BinaryResources.GetDouble(2816)
+                    MyIntialtProject.Walls(0).Stages(MyPreviousSeattlineIndex).EQ_Use = True
                     Dim FRM_Seismic As New HelixPile.FRM_SeismicNew(MyPreviousSeattlineIndex, False, True, MyIntialtProject)
                 End If
 
@@ -274,7 +274,7 @@ Partial Module CalculationModule
             MyBwdata.SetDefaultSingleBreakWater(MyProjectInfo.GeneralInfo)
             If MyProject.Nstages = 0 AndAlso MyProject.Walls.Count = 1 Then
 
-                Dim MySurraceLine = MyProject.Walls(0).S(0)
+                Dim MySurraceLine = MyProject.Walls(0).Stages(0)
                 Dim Initial_top_elevationLeft = 0.0#
                 Dim Initial_top_elevationRight = 0.0#
 
@@ -310,12 +310,12 @@ Partial Module CalculationModule
                 For WallIndex = 0 To MyProj.GetNumberOfWalls
 
                     For i = MyStartWall To MyEndWall
-                        ApplyCantileverShearLimit(MyProj.Walls(WallIndex).S(i), IsApplied)
+                        ApplyCantileverShearLimit(MyProj.Walls(WallIndex).Stages(i), IsApplied)
                     Next
                 Next
             Else
                 For i = MyStartWall To MyEndWall
-                    ApplyCantileverShearLimit(MyProj.Walls(MystartSurface).S(i), IsApplied)
+                    ApplyCantileverShearLimit(MyProj.Walls(MystartSurface).Stages(i), IsApplied)
                 Next
             End If
         End Sub
@@ -329,12 +329,12 @@ Partial Module CalculationModule
                 For WallIndex = 0 To MyProj.GetNumberOfWalls
 
                     For i = MyStartWall To MyEndWall
-                        ApplyCantileverShearLimitValue(MyProj.Walls(WallIndex).S(i), AppliedValue)
+                        ApplyCantileverShearLimitValue(MyProj.Walls(WallIndex).Stages(i), AppliedValue)
                     Next
                 Next
             Else
                 For i = MyStartWall To MyEndWall
-                    ApplyCantileverShearLimitValue(MyProj.Walls(MystartSurface).S(i), AppliedValue)
+                    ApplyCantileverShearLimitValue(MyProj.Walls(MystartSurface).Stages(i), AppliedValue)
                 Next
             End If
         End Sub

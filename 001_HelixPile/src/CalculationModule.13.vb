@@ -58,8 +58,8 @@ Partial Module CalculationModule
             Dim LastWallIndex = CurDS.GetNumberOfWalls
             Dim LastStageIndex = CurDS.GetNumberOfStages
             If LastWallIndex = 0 Then
-                Dim WallStageLeftEL = CurDS.Walls(0).S(LastStageIndex).GetSurfaceELleft
-                Dim WallStageRightEL = CurDS.Walls(0).S(LastStageIndex).GetSurfaceELright
+                Dim WallStageLeftEL = CurDS.Walls(0).Stages(LastStageIndex).GetSurfaceELleft
+                Dim WallStageRightEL = CurDS.Walls(0).Stages(LastStageIndex).GetSurfaceELright
                 Dim ExcavationFlag = -1
 
                 If WallStageRightEL > WallStageLeftEL Then
@@ -69,7 +69,7 @@ Partial Module CalculationModule
                     CurDS.ProjectInfo.Left = CurDS.Walls(0).MyWall.X - ExWidthNew
                     CurDS.Geometry.Left = CurDS.ProjectInfo.Left
                 ElseIf ExcavationFlag = 1 Then
-                    CurDS.ProjectInfo.Right = CurDS.Walls(0).S(LastStageIndex).b(0).X + ExWidthNew
+                    CurDS.ProjectInfo.Right = CurDS.Walls(0).Stages(LastStageIndex).b(0).X + ExWidthNew
                     CurDS.Geometry.Right = CurDS.ProjectInfo.Right
                 End If
 
@@ -382,7 +382,7 @@ Partial Module CalculationModule
                 For Each CurDS In SharedMainFile.DesignSections
                     Dim NumOfWalls = CurDS.GetNumberOfWalls
                     For q1 = 0 To NumOfWalls
-                        CurDS.Walls(q1).c.g = neaDensity
+                        CurDS.Walls(q1).GroundWater.g = neaDensity
                     Next
                 Next
             End If

@@ -135,15 +135,15 @@ Partial Module CalculationModule
             dB = aWall.BaseWidth
             dXs = aWall.Xs
             dX = dX - dB + dXs
-            Dim dSurface As Double = aDS.Walls(0).S(iSt).GetSurfaceELleft()
+            Dim dSurface As Double = aDS.Walls(0).Stages(iSt).GetSurfaceELleft()
             aDS.InsertWallAtX(dX, iSt, aDC)
             aDS.Walls(0).MyWall.HasBaseFooting = False
             For j As Integer = 0 To iSt - 1
-                aDS.Walls(0).S(j).IsActive = False
-                aDS.Walls(0).S(j).WallMode = 0
+                aDS.Walls(0).Stages(j).IsActive = False
+                aDS.Walls(0).Stages(j).WallMode = 0
             Next
-            aDS.Walls(0).S(iSt).IsActive = True
-            aDS.Walls(0).S(iSt).WallMode = 0
+            aDS.Walls(0).Stages(iSt).IsActive = True
+            aDS.Walls(0).Stages(iSt).WallMode = 0
             aDS.Walls(0).MyWall.L = dH
             aDS.Walls(0).MyWall.UseRT_Wall = True
             aDS.Walls(0).MyWall.MyRT_WallIndex = nT
@@ -175,7 +175,7 @@ Partial Module CalculationModule
                     sL = aDS(cD).MyWall(nW).Top - aDS(cD).MyWall(nW).L / BinaryResources.GetDouble(11)
                     dX = BinaryResources.GetDouble(11)
                     If aDS(cD).ProjectInfo.UnitSystem > 1 Then dX = BinaryResources.GetDouble(17)
-                    sL = Math.Min(aDS(cD).Walls(nW).S(wD).ExcavationPoints(aDS(cD).Walls(nW).S(wD).ExcavationPoints.GetUpperBound(0)).Y, aDS(cD).Walls(nW).S(wD).SurfacePoints(0).Y)
+                    sL = Math.Min(aDS(cD).Walls(nW).Stages(wD).ExcavationPoints(aDS(cD).Walls(nW).Stages(wD).ExcavationPoints.GetUpperBound(0)).Y, aDS(cD).Walls(nW).Stages(wD).SurfacePoints(0).Y)
                     sL += dX
                     bG = False
                 End If
@@ -244,7 +244,7 @@ Partial Module CalculationModule
 
             Select Case driving_side
                 Case Is = -1
-                    X = aDS.Walls(iWu).S(0).SurfacePoints(0).X
+                    X = aDS.Walls(iWu).Stages(0).SurfacePoints(0).X
                 Case Is = 1
                     X = aDS.MyWall(iWu).X
             End Select
@@ -334,8 +334,8 @@ Partial Module CalculationModule
             Call SummaryTableBuilder.SetSupportEndFix(aQ.Item(iS0), True, True, 0, NumberOfStages, NumberOfStages)
 
 
-            Call SummaryTableBuilder.Recheck_SupportCoord(aQ.Item(iS0), aDS.Walls(0).S, aDS, aDC) 'Called after adding an anchor.
-            Call StageArrayUtils.Recheck_SupportLengths(aDS.Supports2, aDS.Walls(0).S, aDS.ProjectInfo, aDS, aDC)
+            Call SummaryTableBuilder.Recheck_SupportCoord(aQ.Item(iS0), aDS.Walls(0).Stages, aDS, aDC) 'Called after adding an anchor.
+            Call StageArrayUtils.Recheck_SupportLengths(aDS.Supports2, aDS.Walls(0).Stages, aDS.ProjectInfo, aDS, aDC)
             Call UpdateBitmapsNow(aDC.DesignSections, False, [iS])
             aQ.Item(iS0).IsConnectedToHeelBlock = False
             aQ.Item(iS0).HeelBlockConnectionIndex = -1
@@ -368,7 +368,7 @@ Partial Module CalculationModule
 
                     Select Case driving_side
                         Case Is = -1
-                            dX1 = aDS.Walls(0).S(0).SurfacePoints(0).X
+                            dX1 = aDS.Walls(0).Stages(0).SurfacePoints(0).X
                         Case Is = 1
                             dX1 = aDS.Walls(0).MyWall.X
                     End Select
@@ -377,7 +377,7 @@ Partial Module CalculationModule
 
                     Select Case driving_side
                         Case Is = -1
-                            dX1 = aDS.Walls(1).S(0).SurfacePoints(0).X
+                            dX1 = aDS.Walls(1).Stages(0).SurfacePoints(0).X
                         Case Is = 1
                             dX1 = aDS.Walls(1).MyWall.X
                     End Select
@@ -497,7 +497,7 @@ Partial Module CalculationModule
 
                     Select Case driving_side
                         Case Is = -1
-                            d_W1 = aDS.Walls(0).S(0).SurfacePoints(0).X
+                            d_W1 = aDS.Walls(0).Stages(0).SurfacePoints(0).X
                         Case Is = 1
                             d_W1 = aDS.Walls(0).MyWall.X
                     End Select
@@ -506,7 +506,7 @@ Partial Module CalculationModule
 
                     Select Case driving_side
                         Case Is = -1
-                            d_W1 = aDS.Walls(1).S(0).SurfacePoints(0).X
+                            d_W1 = aDS.Walls(1).Stages(0).SurfacePoints(0).X
                         Case Is = 1
                             d_W1 = aDS.Walls(1).MyWall.X
                     End Select

@@ -220,14 +220,14 @@ Partial Module CalculationModule
                 Case 0
                     Select Case Ri
                         Case DRIVeLeftSide
-                            Rx = pr.Walls(1).S(1).b(1).X
+                            Rx = pr.Walls(1).Stages(1).b(1).X
                         Case DRIVeRightSide
                             Rx = pr.Walls(1).MyWall.X
                     End Select
                 Case 1
                     Select Case Ri
                         Case DRIVeLeftSide
-                            Rx = pr.Walls(0).S(1).b(1).X
+                            Rx = pr.Walls(0).Stages(1).b(1).X
                         Case DRIVeRightSide
                             Rx = pr.Walls(0).MyWall.X
                     End Select
@@ -315,9 +315,9 @@ Partial Module CalculationModule
             Ry = he
             Select Case Ri
                 Case DRIVeLeftSide
-                    dist = (pr.Walls(1).MyWall.X + pr.Walls(1).S(1).b(1).X) * 0.5
+                    dist = (pr.Walls(1).MyWall.X + pr.Walls(1).Stages(1).b(1).X) * 0.5
                 Case DRIVeRightSide
-                    dist = (pr.Walls(0).MyWall.X + pr.Walls(0).S(1).b(1).X) * 0.5
+                    dist = (pr.Walls(0).MyWall.X + pr.Walls(0).Stages(1).b(1).X) * 0.5
             End Select
             nlsT = side
             AddNewFixity(fo, pr.Supports2, dist, Ry, supp, stageIndex, nlsT, pr)
@@ -456,8 +456,8 @@ Partial Module CalculationModule
             SummaryTableBuilder.ActivateSupportForStages(su_syz_s(n), False, True, supp, k, k)
             'end supports adjustments
             SummaryTableBuilder.SetSupportEndFix(su_syz_s(n), True, True, 1, k, k)
-            SummaryTableBuilder.Recheck_SupportCoord(su_syz_s(n), filenew.Walls(1).S, filenew, RefFoundations)
-            StageArrayUtils.Recheck_SupportLengths(filenew.Supports2, filenew.Walls(1).S, filenew.ProjectInfo, filenew, RefFoundations)
+            SummaryTableBuilder.Recheck_SupportCoord(su_syz_s(n), filenew.Walls(1).Stages, filenew, RefFoundations)
+            StageArrayUtils.Recheck_SupportLengths(filenew.Supports2, filenew.Walls(1).Stages, filenew.ProjectInfo, filenew, RefFoundations)
             su_syz_s(n).IsConnectedToHeelBlock = True
             su_syz_s(n).HeelBlockConnectionIndex = -1
         End Sub

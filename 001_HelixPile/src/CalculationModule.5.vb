@@ -314,19 +314,19 @@ Partial Module CalculationModule
                     If Not bSimple Then dif *= 100 ' every 100 ft = 1 inch
                     Select Case iOption
                         Case -1
-                            Dim Y As Double = sp(ID).Walls(0).S(istage).LeftSurface(sp(ID).Walls(0).S(istage).LeftSurface.GetUpperBound(0)).Y
-                            SetLeftSlope(sp(ID).Walls(0).S(istage), dif, False, sp(ID), 0, Y)
+                            Dim Y As Double = sp(ID).Walls(0).Stages(istage).LeftSurface(sp(ID).Walls(0).Stages(istage).LeftSurface.GetUpperBound(0)).Y
+                            SetLeftSlope(sp(ID).Walls(0).Stages(istage), dif, False, sp(ID), 0, Y)
                         Case 0
-                            Dim Y As Double = sp(ID).Walls(0).S(istage).RightSurface(0).Y
-                            SetRightSlope(sp(ID).Walls(0).S(istage), dif, False, sp(ID), 0, Y)
-                            MatchCenterPointsForTwoWalls(sp(ID).Walls(0).S(istage), sp(ID).Walls(1).S(istage))
+                            Dim Y As Double = sp(ID).Walls(0).Stages(istage).RightSurface(0).Y
+                            SetRightSlope(sp(ID).Walls(0).Stages(istage), dif, False, sp(ID), 0, Y)
+                            MatchCenterPointsForTwoWalls(sp(ID).Walls(0).Stages(istage), sp(ID).Walls(1).Stages(istage))
                         Case 1
                             If sp(ID).UseRightWall Then
-                                Dim Y As Double = sp(ID).Walls(1).S(istage).RightSurface(0).Y
-                                SetRightSlope(sp(ID).Walls(1).S(istage), dif, False, sp(ID), 1, Y)
+                                Dim Y As Double = sp(ID).Walls(1).Stages(istage).RightSurface(0).Y
+                                SetRightSlope(sp(ID).Walls(1).Stages(istage), dif, False, sp(ID), 1, Y)
                             Else
-                                Dim Y As Double = sp(ID).Walls(0).S(istage).RightSurface(0).Y
-                                SetRightSlope(sp(ID).Walls(0).S(istage), dif, False, sp(ID), 0, Y)
+                                Dim Y As Double = sp(ID).Walls(0).Stages(istage).RightSurface(0).Y
+                                SetRightSlope(sp(ID).Walls(0).Stages(istage), dif, False, sp(ID), 0, Y)
                             End If
                         Case Else
                             Exit Sub

@@ -262,18 +262,18 @@ apply_water_unW:
         Public Sub Apply_DrivingPressureMethods(ByRef fn As SummaryTableBuilder.DesignSection, ByRef method_id As Integer, ByRef stage_min As Integer, ByRef stage_max As Integer, ByRef id_wall As Integer)
             If id_wall = BinaryResources.GetInt(1) Or id_wall = -1 Then
                 For j = stage_min To stage_max
-                    Apply_DrivingPressureMethods(fn.Walls(BinaryResources.GetInt(1)).S(j), method_id)
+                    Apply_DrivingPressureMethods(fn.Walls(BinaryResources.GetInt(1)).Stages(j), method_id)
                 Next j
             End If
             If fn.UseRightWall Then
                 If id_wall = BinaryResources.GetInt(0) Or id_wall = -1 Then
                     For j = stage_min To stage_max
-                        Apply_DrivingPressureMethods(fn.Walls(BinaryResources.GetInt(0)).S(j), method_id)
+                        Apply_DrivingPressureMethods(fn.Walls(BinaryResources.GetInt(0)).Stages(j), method_id)
                     Next j
                 End If
                 If id_wall > BinaryResources.GetInt(0) Then
                     For j = stage_min To stage_max
-                        Apply_DrivingPressureMethods(fn.Walls(id_wall).S(j), method_id)
+                        Apply_DrivingPressureMethods(fn.Walls(id_wall).Stages(j), method_id)
                     Next j
                 End If
             End If
@@ -281,12 +281,12 @@ apply_water_unW:
                 If id_wall < BinaryResources.GetInt(1) Then
                     For i = BinaryResources.GetInt(1) To fn.GetNumberOfWalls()
                         For j = stage_min To stage_max
-                            If fn.ListOfSupportsAtWall(BinaryResources.GetInt(1), j, BinaryResources.GetInt(1), BinaryResources.GetInt(1)).Count = 0 Then Apply_DrivingPressureMethods(fn.Walls(i).S(j), BinaryResources.GetInt(1381))
+                            If fn.ListOfSupportsAtWall(BinaryResources.GetInt(1), j, BinaryResources.GetInt(1), BinaryResources.GetInt(1)).Count = 0 Then Apply_DrivingPressureMethods(fn.Walls(i).Stages(j), BinaryResources.GetInt(1381))
                         Next j
                     Next i
                 Else
                     For j = stage_min To stage_max
-                        If fn.ListOfSupportsAtWall(BinaryResources.GetInt(1), j, BinaryResources.GetInt(1), BinaryResources.GetInt(1)).Count = 0 Then Apply_DrivingPressureMethods(fn.Walls(id_wall).S(j), BinaryResources.GetInt(1381))
+                        If fn.ListOfSupportsAtWall(BinaryResources.GetInt(1), j, BinaryResources.GetInt(1), BinaryResources.GetInt(1)).Count = 0 Then Apply_DrivingPressureMethods(fn.Walls(id_wall).Stages(j), BinaryResources.GetInt(1381))
                     Next j
                 End If
             End If
@@ -335,20 +335,20 @@ apply_water_unW:
             If id_wall = -1 Then
                 For i = BinaryResources.GetInt(1) To fn.GetNumberOfWalls()
                     For j = stage_min To stage_max
-                        Apply_MinDrivingPressureMethod(fn.Walls(i).S(j), method_id)
+                        Apply_MinDrivingPressureMethod(fn.Walls(i).Stages(j), method_id)
                     Next j
                 Next i
                 Exit Sub
             End If
             If id_wall = BinaryResources.GetInt(1) Or id_wall = -1 Then
                 For j = stage_min To stage_max
-                    Apply_MinDrivingPressureMethod(fn.Walls(BinaryResources.GetInt(1)).S(j), method_id)
+                    Apply_MinDrivingPressureMethod(fn.Walls(BinaryResources.GetInt(1)).Stages(j), method_id)
                 Next j
             End If
             If fn.UseRightWall Then
                 If Not id_wall < BinaryResources.GetInt(0) Or id_wall = -1 Then
                     For j = stage_min To stage_max
-                        Apply_MinDrivingPressureMethod(fn.Walls(id_wall).S(j), method_id)
+                        Apply_MinDrivingPressureMethod(fn.Walls(id_wall).Stages(j), method_id)
                     Next j
                 End If
             End If
@@ -360,20 +360,20 @@ apply_water_unW:
             If id_wall = -1 Then
                 For i = BinaryResources.GetInt(1) To fn.GetNumberOfWalls()
                     For j = stage_min To stage_max
-                        fn.Walls(i).S(j).NegativeMomentPercent = PercentNegativeMoment
+                        fn.Walls(i).Stages(j).NegativeMomentPercent = PercentNegativeMoment
                     Next j
                 Next i
                 Exit Sub
             End If
             If id_wall = BinaryResources.GetInt(1) Or id_wall = -1 Then
                 For j = stage_min To stage_max
-                    fn.Walls(BinaryResources.GetInt(1)).S(j).NegativeMomentPercent = PercentNegativeMoment
+                    fn.Walls(BinaryResources.GetInt(1)).Stages(j).NegativeMomentPercent = PercentNegativeMoment
                 Next j
             End If
             If fn.UseRightWall Then
                 If Not id_wall < BinaryResources.GetInt(0) Or id_wall = -1 Then
                     For j = stage_min To stage_max
-                        fn.Walls(id_wall).S(j).NegativeMomentPercent = PercentNegativeMoment
+                        fn.Walls(id_wall).Stages(j).NegativeMomentPercent = PercentNegativeMoment
                     Next j
                 End If
             End If
@@ -403,20 +403,20 @@ apply_water_unW:
         Public Sub Apply_mElastic(ByRef fn As SummaryTableBuilder.DesignSection, ByRef mElastic As Double)
             For i = BinaryResources.GetInt(1) To fn.GetNumberOfWalls()
                 For j = BinaryResources.GetInt(1) To fn.GetNumberOfStages()
-                    fn.Walls(i).S(j).mElasticLoads = mElastic
+                    fn.Walls(i).Stages(j).mElasticLoads = mElastic
                 Next j
             Next i
         End Sub
         Public Sub Apply_ResistingPressureMethods(ByRef fn As SummaryTableBuilder.DesignSection, ByRef method_id As Integer, ByRef stage_min As Integer, ByRef stage_max As Integer, ByRef id_wall As Integer)
             If id_wall = BinaryResources.GetInt(1) Or id_wall = -1 Then
                 For j = stage_min To stage_max
-                    Apply_ResistingPressureMethods(fn.Walls(BinaryResources.GetInt(1)).S(j), method_id)
+                    Apply_ResistingPressureMethods(fn.Walls(BinaryResources.GetInt(1)).Stages(j), method_id)
                 Next j
             End If
             If fn.UseRightWall Then
                 If id_wall = BinaryResources.GetInt(0) Or id_wall = -1 Then
                     For j = stage_min To stage_max
-                        Apply_ResistingPressureMethods(fn.Walls(BinaryResources.GetInt(0)).S(j), method_id)
+                        Apply_ResistingPressureMethods(fn.Walls(BinaryResources.GetInt(0)).Stages(j), method_id)
                     Next j
                 End If
             End If
@@ -442,7 +442,7 @@ apply_water_unW:
         End Sub
         Public Sub ApplyWaterAnalysisMethod(ByRef fng As SummaryTableBuilder.DesignSection, ByRef method_id As Integer, ByRef stage_min As Integer, ByRef stage_max As Integer)
             For i = BinaryResources.GetInt(1) To fng.GetNumberOfWalls()
-                ApplyWaterAnalysisMethod(fng.Walls(i).S, method_id, stage_min, stage_max)
+                ApplyWaterAnalysisMethod(fng.Walls(i).Stages, method_id, stage_min, stage_max)
             Next i
         End Sub
         Public Sub ApplyWaterAnalysisMethod(ByRef str As List(Of StageListHelpers.StageSettings), ByRef method_id As Integer, ByRef stage_min As Integer, ByRef stage_max As Integer)

@@ -57,7 +57,7 @@ Partial Module CalculationModule
                 ' Walls start at 1, so Walls(0) is not written here. Only
                 ' Apply_WallAnalysisLEMmethod addresses Walls(0).
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).S(k).WaterData.Tidal_BoundaryCondition = value
+                    section.Walls(r).Stages(k).WaterData.Tidal_BoundaryCondition = value
                 Next
             Next
 
@@ -102,7 +102,7 @@ Partial Module CalculationModule
 
                 Dim numsubregions As Integer = section.GetNumberOfWalls
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).S(k).WaterData.Wave_FloodingCondition = value
+                    section.Walls(r).Stages(k).WaterData.Wave_FloodingCondition = value
                 Next
             Next
 
@@ -142,7 +142,7 @@ Partial Module CalculationModule
 
                 Dim numsubregions As Integer = section.GetNumberOfWalls
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).S(k).WaterData.StreamFlow_FloodingCondition = value
+                    section.Walls(r).Stages(k).WaterData.StreamFlow_FloodingCondition = value
                 Next
             Next
 
@@ -185,7 +185,7 @@ Partial Module CalculationModule
 
                 Dim numsubregions As Integer = section.GetNumberOfWalls
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).S(k).GeoStaticPressureDistribution = value
+                    section.Walls(r).Stages(k).GeoStaticPressureDistribution = value
                 Next
             Next
 
@@ -233,7 +233,7 @@ Partial Module CalculationModule
 
                 Dim numsubregions As Integer = section.GetNumberOfWalls
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).S(k).GravityWallAnalysisRotation = value
+                    section.Walls(r).Stages(k).GravityWallAnalysisRotation = value
                 Next
             Next
 
@@ -302,7 +302,7 @@ Partial Module CalculationModule
 
                 Dim numsubregions As Integer = section.GetNumberOfWalls
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).S(k).MSE_SlidingMethod = value
+                    section.Walls(r).Stages(k).MSE_SlidingMethod = value
                 Next
             Next
 
@@ -342,7 +342,7 @@ Partial Module CalculationModule
 
                 Dim numsubregions As Integer = section.GetNumberOfWalls
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).S(k).MSE_BearingMethod = value
+                    section.Walls(r).Stages(k).MSE_BearingMethod = value
                 Next
             Next
 
@@ -382,7 +382,7 @@ Partial Module CalculationModule
             For k As Integer = firstStage To lastStage
                 Dim numsubregions As Integer = section.GetNumberOfWalls
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).S(k).GravityWall_BearingStress_MultipleSupports_ComputeMethod = value
+                    section.Walls(r).Stages(k).GravityWall_BearingStress_MultipleSupports_ComputeMethod = value
                 Next
             Next
 
@@ -398,7 +398,7 @@ Partial Module CalculationModule
 
                 Dim numsubregions As Integer = section.GetNumberOfWalls
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).S(k).UseHighFsBearingLimitsInGravityWallDesign = value
+                    section.Walls(r).Stages(k).UseHighFsBearingLimitsInGravityWallDesign = value
                 Next
             Next
 
@@ -470,7 +470,7 @@ Partial Module CalculationModule
 
                 Dim numsubregions As Integer = section.GetNumberOfWalls
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).S(k).PilesUseFSsetbyUser = value
+                    section.Walls(r).Stages(k).PilesUseFSsetbyUser = value
                 Next
             Next
 
@@ -508,7 +508,7 @@ Partial Module CalculationModule
 
                 Dim numsubregions As Integer = section.GetNumberOfWalls
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).S(k).PilesFSshaft = value
+                    section.Walls(r).Stages(k).PilesFSshaft = value
                 Next
             Next
 
@@ -546,7 +546,7 @@ Partial Module CalculationModule
 
                 Dim numsubregions As Integer = section.GetNumberOfWalls
                 For r As Integer = 1 To numsubregions
-                    section.Walls(r).S(k).PilesFSbearing = value
+                    section.Walls(r).Stages(k).PilesFSbearing = value
                 Next
             Next
 
@@ -566,7 +566,7 @@ Partial Module CalculationModule
                     ' 2.5 becomes 2 and 3.5 becomes 4. The Integer overload below widens its value
                     ' to Double when calling this, so a whole code such as 3 arrives unchanged as
                     ' 3.
-                    section.Walls(r).S(k).PileSTRcode = CInt(value)
+                    section.Walls(r).Stages(k).PileSTRcode = CInt(value)
                 Next
             Next
 
@@ -608,7 +608,7 @@ Partial Module CalculationModule
 
             If wallIndex = 1 Or wallIndex = -1 Then
                 For j As Integer = firstStage To lastStage 'sets all stages for the design section 
-                    Apply_WallAnalysisLEMmethod(section.Walls(1).S(j), method)
+                    Apply_WallAnalysisLEMmethod(section.Walls(1).Stages(j), method)
                 Next
             End If
 
@@ -618,20 +618,20 @@ Partial Module CalculationModule
 
                 If wallIndex = 0 Then
                     For j As Integer = firstStage To lastStage 'sets all stages for the design section 
-                        Apply_WallAnalysisLEMmethod(section.Walls(0).S(j), method)
+                        Apply_WallAnalysisLEMmethod(section.Walls(0).Stages(j), method)
                     Next
                 ElseIf wallIndex < 1 Then
                     Dim numw As Integer = section.GetNumberOfWalls
                     For r As Integer = 1 To numw
                         For j As Integer = firstStage To lastStage 'sets all stages for the design section 
-                            Apply_WallAnalysisLEMmethod(section.Walls(r).S(j), method)
+                            Apply_WallAnalysisLEMmethod(section.Walls(r).Stages(j), method)
                         Next
                     Next
                 Else
                     ' wallIndex is used directly as an index here, so a value above 1 must exist
                     ' in Walls for this section.
                     For j As Integer = firstStage To lastStage 'sets all stages for the design section 
-                        Apply_WallAnalysisLEMmethod(section.Walls(wallIndex).S(j), method)
+                        Apply_WallAnalysisLEMmethod(section.Walls(wallIndex).Stages(j), method)
                     Next
                 End If
             End If

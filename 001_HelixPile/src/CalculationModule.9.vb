@@ -34,9 +34,9 @@ Partial Module CalculationModule
                     Select Case commandId
                         'UseWall KaC US In ACTIVE EQ
                         Case BinaryResources.GetInt(78)
-                            section.Walls(BinaryResources.GetInt(1)).S(stage).UseWallKaC = enabled
+                            section.Walls(BinaryResources.GetInt(1)).Stages(stage).UseWallKaC = enabled
                         Case BinaryResources.GetInt(79)
-                            section.Walls(BinaryResources.GetInt(1)).S(stage).UseWallKpC = enabled
+                            section.Walls(BinaryResources.GetInt(1)).Stages(stage).UseWallKpC = enabled
                     End Select
                 End If
                 'Design Parameters
@@ -49,65 +49,65 @@ Partial Module CalculationModule
                             ' Wall type "h" is written by this Select and also by the separate
                             ' checks for ids GetInt(290) and GetInt(297). Whichever command
                             ' arrives last decides the wall type.
-                            Case 0 : section.Walls(BinaryResources.GetInt(1)).S(stage).h = BinaryResources.GetInt(1)
-                            Case 1 : section.Walls(BinaryResources.GetInt(1)).S(stage).h = BinaryResources.GetInt(0)
-                            Case 2 : section.Walls(BinaryResources.GetInt(1)).S(stage).h = BinaryResources.GetInt(3)
-                            Case 3 : section.Walls(BinaryResources.GetInt(1)).S(stage).h = BinaryResources.GetInt(2)
-                            Case 4 : section.Walls(BinaryResources.GetInt(1)).S(stage).h = BinaryResources.GetInt(16)
-                            Case 5 : section.Walls(BinaryResources.GetInt(1)).S(stage).h = BinaryResources.GetInt(15)
-                            Case 6 : section.Walls(BinaryResources.GetInt(1)).S(stage).h = BinaryResources.GetInt(17)
+                            Case 0 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(1)
+                            Case 1 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(0)
+                            Case 2 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(3)
+                            Case 3 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(2)
+                            Case 4 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(16)
+                            Case 5 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(15)
+                            Case 6 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(17)
                                 'anchored bulkhead wall 
-                            Case BinaryResources.GetInt(295) : section.Walls(BinaryResources.GetInt(1)).S(stage).h = BinaryResources.GetInt(19)
+                            Case BinaryResources.GetInt(295) : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(19)
                                 'double sheet pile wall
-                            Case BinaryResources.GetInt(379) : section.Walls(BinaryResources.GetInt(1)).S(stage).h = BinaryResources.GetInt(20)
+                            Case BinaryResources.GetInt(379) : section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(20)
                         End Select
                     End If
 
                     If commandId = BinaryResources.GetInt(290) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(stage).h = BinaryResources.GetInt(18)
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(18)
                     End If
 
-                    If commandId = BinaryResources.GetInt(18) Then section.Walls(BinaryResources.GetInt(1)).S(stage).UseWallFRA = enabled
+                    If commandId = BinaryResources.GetInt(18) Then section.Walls(BinaryResources.GetInt(1)).Stages(stage).UseWallFRA = enabled
 
                     If (commandId >= BinaryResources.GetInt(19)) = True And (commandId <= BinaryResources.GetInt(22)) = True Then
                         Select Case commandId
                             ' "ao" is also set by ids GetInt(342) and GetInt(288) outside this
                             ' range check, so those ids need their own If blocks.
-                            Case BinaryResources.GetInt(19) : section.Walls(BinaryResources.GetInt(1)).S(stage).ao = BinaryResources.GetInt(0)
-                            Case BinaryResources.GetInt(19) + 1 : section.Walls(BinaryResources.GetInt(1)).S(stage).ao = BinaryResources.GetInt(1)
-                            Case BinaryResources.GetInt(19) + 2 : section.Walls(BinaryResources.GetInt(1)).S(stage).ao = BinaryResources.GetInt(3)
-                            Case BinaryResources.GetInt(19) + 3 : section.Walls(BinaryResources.GetInt(1)).S(stage).ao = BinaryResources.GetInt(2)
+                            Case BinaryResources.GetInt(19) : section.Walls(BinaryResources.GetInt(1)).Stages(stage).ao = BinaryResources.GetInt(0)
+                            Case BinaryResources.GetInt(19) + 1 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).ao = BinaryResources.GetInt(1)
+                            Case BinaryResources.GetInt(19) + 2 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).ao = BinaryResources.GetInt(3)
+                            Case BinaryResources.GetInt(19) + 3 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).ao = BinaryResources.GetInt(2)
                         End Select
                     End If
                     If commandId = BinaryResources.GetInt(342) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(stage).ao = BinaryResources.GetInt(15)
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).ao = BinaryResources.GetInt(15)
                     End If
 
                     If commandId = BinaryResources.GetInt(288) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(stage).ao = BinaryResources.GetInt(16)
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).ao = BinaryResources.GetInt(16)
                     End If
 
                     If commandId = BinaryResources.GetInt(286) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(stage).fx.ConsiderArching = enabled
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).fx.ConsiderArching = enabled
                     End If
 
                     If commandId = BinaryResources.GetInt(291) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(stage).aw = enabled
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).aw = enabled
                     End If
 
                     If commandId = BinaryResources.GetInt(285) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(stage).ak = enabled
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).ak = enabled
                     End If
 
-                    If commandId = BinaryResources.GetInt(363) Then section.Walls(BinaryResources.GetInt(1)).S(stage).at = enabled
+                    If commandId = BinaryResources.GetInt(363) Then section.Walls(BinaryResources.GetInt(1)).Stages(stage).at = enabled
 
                     ' Turning this option off also resets "an" to the GetInt(1) resource. This is
                     ' the same value that ids GetInt(75) and GetInt(76) write when disabled, so
                     ' any earlier "an" choice is dropped.
                     If commandId = BinaryResources.GetInt(23) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(stage).UseWallFRP = enabled
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).UseWallFRP = enabled
                         If enabled = False Then
-                            section.Walls(BinaryResources.GetInt(1)).S(stage).an = BinaryResources.GetInt(1)
+                            section.Walls(BinaryResources.GetInt(1)).Stages(stage).an = BinaryResources.GetInt(1)
                         End If
                     End If
 
@@ -131,40 +131,40 @@ Partial Module CalculationModule
                         End If
                     End If
 
-                    If commandId = BinaryResources.GetInt(396) Then section.Walls(BinaryResources.GetInt(1)).S(stage).UseNetWaterForceMethod = enabled
+                    If commandId = BinaryResources.GetInt(396) Then section.Walls(BinaryResources.GetInt(1)).Stages(stage).UseNetWaterForceMethod = enabled
 
                     If commandId = BinaryResources.GetInt(1086) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(stage).EQ_UseAutoActiveSearchFX_EQ = enabled
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).EQ_UseAutoActiveSearchFX_EQ = enabled
                     End If
 
                     If commandId = BinaryResources.GetInt(405) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(stage).EQ_MO_TO_ROCK = enabled
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).EQ_MO_TO_ROCK = enabled
                     End If
 
                     If commandId = BinaryResources.GetInt(364) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(stage).ft.e = enabled
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).ft.e = enabled
                     End If
 
                     If commandId = BinaryResources.GetInt(297) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(stage).h = BinaryResources.GetInt(26)
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).h = BinaryResources.GetInt(26)
                     End If
 
-                    If commandId = BinaryResources.GetInt(458) Then section.Walls(BinaryResources.GetInt(1)).S(stage).gq = enabled
+                    If commandId = BinaryResources.GetInt(458) Then section.Walls(BinaryResources.GetInt(1)).Stages(stage).gq = enabled
 
-                    If commandId = BinaryResources.GetInt(344) Then section.Walls(BinaryResources.GetInt(1)).S(stage).gr = enabled
+                    If commandId = BinaryResources.GetInt(344) Then section.Walls(BinaryResources.GetInt(1)).Stages(stage).gr = enabled
 
                     ' EQ_Use is mirrored to the wall indexed by GetInt(0) here, so seismic use
                     ' ends up the same on both walls even when designSide names only this wall.
                     If commandId = BinaryResources.GetInt(28) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(stage).EQ_Use = enabled
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).EQ_Use = enabled
                         If section.UseRightWall = True And section.GetNumberOfWalls() > BinaryResources.GetInt(1) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).EQ_Use = enabled
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).EQ_Use = enabled
                         End If
                     End If
 
                     ' In this block "g" is written on one wall only. The matching command in the
                     ' other wall's block writes both walls.
-                    If commandId = BinaryResources.GetInt(14) Then section.Walls(BinaryResources.GetInt(1)).S(stage).g = enabled
+                    If commandId = BinaryResources.GetInt(14) Then section.Walls(BinaryResources.GetInt(1)).Stages(stage).g = enabled
 
                     ' Auto_Redesign_Supports is section-wide, so with allStages it is rewritten
                     ' once per stage with the same value.
@@ -174,52 +174,52 @@ Partial Module CalculationModule
                     If ((commandId >= BinaryResources.GetInt(72)) = True And (commandId <= BinaryResources.GetInt(72) + BinaryResources.GetInt(3)) = True) Then
                         Select Case commandId
                             Case BinaryResources.GetInt(72)
-                                section.Walls(BinaryResources.GetInt(1)).S(stage).l = BinaryResources.GetInt(1)
+                                section.Walls(BinaryResources.GetInt(1)).Stages(stage).l = BinaryResources.GetInt(1)
                             Case BinaryResources.GetInt(72) + BinaryResources.GetInt(0)
-                                section.Walls(BinaryResources.GetInt(1)).S(stage).l = BinaryResources.GetInt(3)
+                                section.Walls(BinaryResources.GetInt(1)).Stages(stage).l = BinaryResources.GetInt(3)
                             Case BinaryResources.GetInt(72) + BinaryResources.GetInt(3)
-                                section.Walls(BinaryResources.GetInt(1)).S(stage).l = BinaryResources.GetInt(0)
+                                section.Walls(BinaryResources.GetInt(1)).Stages(stage).l = BinaryResources.GetInt(0)
                         End Select
                     End If
-                    If commandId = BinaryResources.GetInt(257) Then section.Walls(BinaryResources.GetInt(1)).S(stage).l = BinaryResources.GetInt(2)
+                    If commandId = BinaryResources.GetInt(257) Then section.Walls(BinaryResources.GetInt(1)).Stages(stage).l = BinaryResources.GetInt(2)
 
                     ' Ids GetInt(75) and GetInt(76) share the field "an". Enabling one replaces
                     ' the other's value, and disabling either sets the GetInt(1) resource value
                     ' whatever the current value is.
                     If commandId = BinaryResources.GetInt(75) Then
                         If enabled = True Then
-                            section.Walls(BinaryResources.GetInt(1)).S(stage).an = BinaryResources.GetInt(0)
+                            section.Walls(BinaryResources.GetInt(1)).Stages(stage).an = BinaryResources.GetInt(0)
                         Else
-                            section.Walls(BinaryResources.GetInt(1)).S(stage).an = BinaryResources.GetInt(1)
+                            section.Walls(BinaryResources.GetInt(1)).Stages(stage).an = BinaryResources.GetInt(1)
                         End If
                     End If
 
                     If commandId = BinaryResources.GetInt(76) Then
                         If enabled = True Then
-                            section.Walls(BinaryResources.GetInt(1)).S(stage).an = BinaryResources.GetInt(2)
+                            section.Walls(BinaryResources.GetInt(1)).Stages(stage).an = BinaryResources.GetInt(2)
                         Else
-                            section.Walls(BinaryResources.GetInt(1)).S(stage).an = BinaryResources.GetInt(1)
+                            section.Walls(BinaryResources.GetInt(1)).Stages(stage).an = BinaryResources.GetInt(1)
                         End If
                     End If
 
                     If commandId = BinaryResources.GetInt(43) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(stage).Use_UserTiebackGEOFS = enabled
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stage).Use_UserTiebackGEOFS = enabled
                     End If
 
                     ' intValue is only read in this method, never assigned, so passing it ByRef
                     ' leaves the caller's variable unchanged.
-                    If commandId = BinaryResources.GetInt(256) Then section.Walls(BinaryResources.GetInt(1)).S(stage).ey = intValue
+                    If commandId = BinaryResources.GetInt(256) Then section.Walls(BinaryResources.GetInt(1)).Stages(stage).ey = intValue
                     ' This Select runs for every command. Ids that match no case fall through
                     ' without a change.
                     Select Case commandId
                         'wall slope Against
-                        Case BinaryResources.GetInt(54) : section.Walls(BinaryResources.GetInt(1)).S(stage).fp = BinaryResources.GetInt(1)
+                        Case BinaryResources.GetInt(54) : section.Walls(BinaryResources.GetInt(1)).Stages(stage).fp = BinaryResources.GetInt(1)
                             'wall slope With
-                        Case BinaryResources.GetInt(54) + 1 : section.Walls(BinaryResources.GetInt(1)).S(stage).fp = BinaryResources.GetInt(0)
+                        Case BinaryResources.GetInt(54) + 1 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).fp = BinaryResources.GetInt(0)
                             'no wall slope
-                        Case BinaryResources.GetInt(54) + 2 : section.Walls(BinaryResources.GetInt(1)).S(stage).fp = BinaryResources.GetInt(3)
+                        Case BinaryResources.GetInt(54) + 2 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).fp = BinaryResources.GetInt(3)
                             'unspecified wall slope
-                        Case BinaryResources.GetInt(54) + 3 : section.Walls(BinaryResources.GetInt(1)).S(stage).fp = BinaryResources.GetInt(2)
+                        Case BinaryResources.GetInt(54) + 3 : section.Walls(BinaryResources.GetInt(1)).Stages(stage).fp = BinaryResources.GetInt(2)
                     End Select
                 End If
                 'Toe failure optimization
@@ -235,9 +235,9 @@ Partial Module CalculationModule
                     'all
                     stageCount = section.GetNumberOfStages()
                     For loopStage = BinaryResources.GetInt(1) To stageCount
-                        section.Walls(BinaryResources.GetInt(1)).S(loopStage).jf = enabled
+                        section.Walls(BinaryResources.GetInt(1)).Stages(loopStage).jf = enabled
                         If section.UseRightWall = True And section.GetNumberOfWalls() > BinaryResources.GetInt(1) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(loopStage).jf = section.Walls(BinaryResources.GetInt(1)).S(loopStage).jf
+                            section.Walls(BinaryResources.GetInt(0)).Stages(loopStage).jf = section.Walls(BinaryResources.GetInt(1)).Stages(loopStage).jf
                         End If
                     Next
                 End If
@@ -245,9 +245,9 @@ Partial Module CalculationModule
                     ' This uses section.CurrentStage rather than the loop stage, so allStages does
                     ' not spread this flag. The current stage is just rewritten on each pass.
                     selectedStage = section.CurrentStage
-                    section.Walls(BinaryResources.GetInt(1)).S(selectedStage).jg = enabled
+                    section.Walls(BinaryResources.GetInt(1)).Stages(selectedStage).jg = enabled
                     If section.UseRightWall = True And section.GetNumberOfWalls() > BinaryResources.GetInt(1) Then
-                        section.Walls(BinaryResources.GetInt(0)).S(selectedStage).jg = section.Walls(BinaryResources.GetInt(1)).S(selectedStage).jg
+                        section.Walls(BinaryResources.GetInt(0)).Stages(selectedStage).jg = section.Walls(BinaryResources.GetInt(1)).Stages(selectedStage).jg
                     End If
                 End If
                 ' The undrained choice also goes to section.CurrentStage only, whatever stageIndex
@@ -257,27 +257,27 @@ Partial Module CalculationModule
                     Select Case commandId
                         'oeration type is UU
                         Case BinaryResources.GetInt(69)
-                            section.Walls(BinaryResources.GetInt(1)).S(selectedStage).UndrainedAnalysis = BinaryResources.GetInt(1)
+                            section.Walls(BinaryResources.GetInt(1)).Stages(selectedStage).UndrainedAnalysis = BinaryResources.GetInt(1)
                             'oeration type is CU
                         Case BinaryResources.GetInt(69) + 1
-                            section.Walls(BinaryResources.GetInt(1)).S(selectedStage).UndrainedAnalysis = BinaryResources.GetInt(0)
+                            section.Walls(BinaryResources.GetInt(1)).Stages(selectedStage).UndrainedAnalysis = BinaryResources.GetInt(0)
                             'Disable
                         Case BinaryResources.GetInt(69) + 2
-                            section.Walls(BinaryResources.GetInt(1)).S(selectedStage).UndrainedAnalysis = BinaryResources.GetInt(3)
+                            section.Walls(BinaryResources.GetInt(1)).Stages(selectedStage).UndrainedAnalysis = BinaryResources.GetInt(3)
                     End Select
                     If section.UseRightWall = True And section.GetNumberOfWalls() > BinaryResources.GetInt(1) Then
-                        section.Walls(BinaryResources.GetInt(0)).S(selectedStage).UndrainedAnalysis = section.Walls(BinaryResources.GetInt(1)).S(selectedStage).UndrainedAnalysis
+                        section.Walls(BinaryResources.GetInt(0)).Stages(selectedStage).UndrainedAnalysis = section.Walls(BinaryResources.GetInt(1)).Stages(selectedStage).UndrainedAnalysis
                     End If
                     ' ResetCalculated is called on the wall's stage array only once a calculation
                     ' has been done. Before that there are no results that depend on this setting.
                     If UnitConversions.IsCalculated Then
-                        SummaryTableBuilder.ResetCalculated(section.Walls(BinaryResources.GetInt(1)).S, BinaryResources.GetInt(1), True)
+                        SummaryTableBuilder.ResetCalculated(section.Walls(BinaryResources.GetInt(1)).Stages, BinaryResources.GetInt(1), True)
                     End If
                 End If
                 ' Wedge optimization, lining, clay wall friction and slope setting sit outside the
                 ' designSide test, so they reach this wall for any designSide.
                 If commandId = BinaryResources.GetInt(77) Then
-                    section.Walls(BinaryResources.GetInt(1)).S(stage).fc.UseWedgeOptimization = enabled
+                    section.Walls(BinaryResources.GetInt(1)).Stages(stage).fc.UseWedgeOptimization = enabled
                 End If
 
                 ' The lining level is the larger of PrimaryValue and Z, and both are set to it so
@@ -292,11 +292,11 @@ Partial Module CalculationModule
                 End If
 
                 If commandId = BinaryResources.GetInt(81) Then
-                    section.Walls(BinaryResources.GetInt(1)).S(stage).IncludeWallFrictionForClays = enabled
+                    section.Walls(BinaryResources.GetInt(1)).Stages(stage).IncludeWallFrictionForClays = enabled
                 End If
 
                 If commandId = BinaryResources.GetInt(82) Then
-                    section.Walls(BinaryResources.GetInt(1)).S(stage).SlopeCharacterize = intValue
+                    section.Walls(BinaryResources.GetInt(1)).Stages(stage).SlopeCharacterize = intValue
                 End If
 
                 ' This block only needs UseRightWall. The mirroring steps inside it also check
@@ -309,13 +309,13 @@ Partial Module CalculationModule
                         Select Case commandId
                             'UseWall KaC US In ACTIVE EQ
                             Case BinaryResources.GetInt(78)
-                                section.Walls(BinaryResources.GetInt(0)).S(stage).UseWallKaC = enabled
+                                section.Walls(BinaryResources.GetInt(0)).Stages(stage).UseWallKaC = enabled
                             Case BinaryResources.GetInt(78) + 1
-                                section.Walls(BinaryResources.GetInt(0)).S(stage).UseWallKpC = enabled
+                                section.Walls(BinaryResources.GetInt(0)).Stages(stage).UseWallKpC = enabled
                             Case BinaryResources.GetInt(78) + 3
-                                section.Walls(BinaryResources.GetInt(0)).S(stage).IncludeWallFrictionForClays = enabled
+                                section.Walls(BinaryResources.GetInt(0)).Stages(stage).IncludeWallFrictionForClays = enabled
                             Case BinaryResources.GetInt(78) + 4
-                                section.Walls(BinaryResources.GetInt(0)).S(stage).SlopeCharacterize = intValue
+                                section.Walls(BinaryResources.GetInt(0)).Stages(stage).SlopeCharacterize = intValue
                         End Select
                     End If
 
@@ -329,64 +329,64 @@ Partial Module CalculationModule
                         If (commandId >= BinaryResources.GetInt(1)) = True And (commandId <= BinaryResources.GetInt(17)) = True Or commandId = BinaryResources.GetInt(295) Or commandId = BinaryResources.GetInt(379) Then
                             'DETERMINE THE STRUCTURE WALL TYOE
                             Select Case commandId
-                                Case 0 : section.Walls(BinaryResources.GetInt(0)).S(stage).h = BinaryResources.GetInt(1)
-                                Case 1 : section.Walls(BinaryResources.GetInt(0)).S(stage).h = BinaryResources.GetInt(0)
-                                Case 2 : section.Walls(BinaryResources.GetInt(0)).S(stage).h = BinaryResources.GetInt(3)
-                                Case 3 : section.Walls(BinaryResources.GetInt(0)).S(stage).h = BinaryResources.GetInt(2)
-                                Case 4 : section.Walls(BinaryResources.GetInt(0)).S(stage).h = BinaryResources.GetInt(16)
-                                Case 5 : section.Walls(BinaryResources.GetInt(0)).S(stage).h = BinaryResources.GetInt(15)
-                                Case 6 : section.Walls(BinaryResources.GetInt(0)).S(stage).h = BinaryResources.GetInt(17)
+                                Case 0 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(1)
+                                Case 1 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(0)
+                                Case 2 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(3)
+                                Case 3 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(2)
+                                Case 4 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(16)
+                                Case 5 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(15)
+                                Case 6 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(17)
                                     'anchored bulkhead wall 
-                                Case BinaryResources.GetInt(295) : section.Walls(BinaryResources.GetInt(0)).S(stage).h = BinaryResources.GetInt(19)
+                                Case BinaryResources.GetInt(295) : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(19)
                                     'double sheet pile wall
-                                Case BinaryResources.GetInt(379) : section.Walls(BinaryResources.GetInt(0)).S(stage).h = BinaryResources.GetInt(20)
+                                Case BinaryResources.GetInt(379) : section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(20)
                             End Select
                         End If
 
                         If commandId = BinaryResources.GetInt(290) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).h = BinaryResources.GetInt(18)
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(18)
                         End If
 
-                        If commandId = BinaryResources.GetInt(18) Then section.Walls(BinaryResources.GetInt(0)).S(stage).UseWallFRA = enabled
+                        If commandId = BinaryResources.GetInt(18) Then section.Walls(BinaryResources.GetInt(0)).Stages(stage).UseWallFRA = enabled
 
                         If (commandId >= BinaryResources.GetInt(19)) = True And (commandId <= BinaryResources.GetInt(22)) = True Then
                             Select Case commandId
-                                Case BinaryResources.GetInt(19) : section.Walls(BinaryResources.GetInt(0)).S(stage).ao = BinaryResources.GetInt(0)
-                                Case BinaryResources.GetInt(19) + 1 : section.Walls(BinaryResources.GetInt(0)).S(stage).ao = BinaryResources.GetInt(1)
-                                Case BinaryResources.GetInt(19) + 2 : section.Walls(BinaryResources.GetInt(0)).S(stage).ao = BinaryResources.GetInt(3)
-                                Case BinaryResources.GetInt(19) + 3 : section.Walls(BinaryResources.GetInt(0)).S(stage).ao = BinaryResources.GetInt(2)
+                                Case BinaryResources.GetInt(19) : section.Walls(BinaryResources.GetInt(0)).Stages(stage).ao = BinaryResources.GetInt(0)
+                                Case BinaryResources.GetInt(19) + 1 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).ao = BinaryResources.GetInt(1)
+                                Case BinaryResources.GetInt(19) + 2 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).ao = BinaryResources.GetInt(3)
+                                Case BinaryResources.GetInt(19) + 3 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).ao = BinaryResources.GetInt(2)
                             End Select
                         End If
                         If commandId = BinaryResources.GetInt(342) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).ao = BinaryResources.GetInt(15)
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).ao = BinaryResources.GetInt(15)
                         End If
 
                         If commandId = BinaryResources.GetInt(288) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).ao = BinaryResources.GetInt(16)
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).ao = BinaryResources.GetInt(16)
                         End If
 
                         If commandId = BinaryResources.GetInt(286) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).fx.ConsiderArching = enabled
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).fx.ConsiderArching = enabled
                         End If
 
                         If commandId = BinaryResources.GetInt(291) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).aw = enabled
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).aw = enabled
                         End If
 
                         If commandId = BinaryResources.GetInt(285) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).ak = enabled
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).ak = enabled
                         End If
 
                         If commandId = BinaryResources.GetInt(363) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).at = enabled
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).at = enabled
                         End If
 
                         ' As on the other wall, disabling this option also resets "an" to the
                         ' GetInt(1) resource value.
                         If commandId = BinaryResources.GetInt(23) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).UseWallFRP = enabled
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).UseWallFRP = enabled
                             If enabled = False Then
-                                section.Walls(BinaryResources.GetInt(0)).S(stage).an = BinaryResources.GetInt(1)
+                                section.Walls(BinaryResources.GetInt(0)).Stages(stage).an = BinaryResources.GetInt(1)
                             End If
                         End If
 
@@ -406,33 +406,33 @@ Partial Module CalculationModule
                             End If
                         End If
 
-                        If commandId = BinaryResources.GetInt(396) Then section.Walls(BinaryResources.GetInt(0)).S(stage).UseNetWaterForceMethod = enabled
+                        If commandId = BinaryResources.GetInt(396) Then section.Walls(BinaryResources.GetInt(0)).Stages(stage).UseNetWaterForceMethod = enabled
 
                         If commandId = BinaryResources.GetInt(1086) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).EQ_UseAutoActiveSearchFX_EQ = enabled
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).EQ_UseAutoActiveSearchFX_EQ = enabled
                         End If
 
                         If commandId = BinaryResources.GetInt(405) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).EQ_MO_TO_ROCK = enabled
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).EQ_MO_TO_ROCK = enabled
                         End If
 
-                        If commandId = BinaryResources.GetInt(364) Then section.Walls(BinaryResources.GetInt(0)).S(stage).ft.e = enabled
+                        If commandId = BinaryResources.GetInt(364) Then section.Walls(BinaryResources.GetInt(0)).Stages(stage).ft.e = enabled
 
                         If commandId = BinaryResources.GetInt(297) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).h = BinaryResources.GetInt(26)
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).h = BinaryResources.GetInt(26)
                         End If
 
-                        If commandId = BinaryResources.GetInt(458) Then section.Walls(BinaryResources.GetInt(0)).S(stage).gq = enabled
+                        If commandId = BinaryResources.GetInt(458) Then section.Walls(BinaryResources.GetInt(0)).Stages(stage).gq = enabled
 
-                        If commandId = BinaryResources.GetInt(344) Then section.Walls(BinaryResources.GetInt(0)).S(stage).gr = enabled
+                        If commandId = BinaryResources.GetInt(344) Then section.Walls(BinaryResources.GetInt(0)).Stages(stage).gr = enabled
 
-                        If commandId = BinaryResources.GetInt(28) Then section.Walls(BinaryResources.GetInt(0)).S(stage).EQ_Use = enabled
+                        If commandId = BinaryResources.GetInt(28) Then section.Walls(BinaryResources.GetInt(0)).Stages(stage).EQ_Use = enabled
 
                         ' Both walls get "g" here, so with this designSide the two walls always
                         ' end up equal for this option.
                         If commandId = BinaryResources.GetInt(14) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).g = enabled
-                            section.Walls(BinaryResources.GetInt(1)).S(stage).g = enabled
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).g = enabled
+                            section.Walls(BinaryResources.GetInt(1)).Stages(stage).g = enabled
                         End If
 
                         If commandId = BinaryResources.GetInt(66) Then
@@ -446,14 +446,14 @@ Partial Module CalculationModule
                         If (commandId >= BinaryResources.GetInt(72)) = True And (commandId <= BinaryResources.GetInt(72) + BinaryResources.GetInt(3)) = True Then
                             Select Case commandId
                                 Case BinaryResources.GetInt(72)
-                                    section.Walls(BinaryResources.GetInt(0)).S(stage).l = BinaryResources.GetInt(1)
+                                    section.Walls(BinaryResources.GetInt(0)).Stages(stage).l = BinaryResources.GetInt(1)
                                 Case BinaryResources.GetInt(72) + BinaryResources.GetInt(0)
-                                    section.Walls(BinaryResources.GetInt(0)).S(stage).l = BinaryResources.GetInt(3)
+                                    section.Walls(BinaryResources.GetInt(0)).Stages(stage).l = BinaryResources.GetInt(3)
                                 Case BinaryResources.GetInt(72) + BinaryResources.GetInt(3)
-                                    section.Walls(BinaryResources.GetInt(0)).S(stage).l = BinaryResources.GetInt(0)
+                                    section.Walls(BinaryResources.GetInt(0)).Stages(stage).l = BinaryResources.GetInt(0)
                             End Select
                         End If
-                        If commandId = BinaryResources.GetInt(257) Then section.Walls(BinaryResources.GetInt(0)).S(stage).l = BinaryResources.GetInt(2)
+                        If commandId = BinaryResources.GetInt(257) Then section.Walls(BinaryResources.GetInt(0)).Stages(stage).l = BinaryResources.GetInt(2)
 
 
                         ' "an" follows the same rules as on the other wall. Ids GetInt(75) and
@@ -461,39 +461,39 @@ Partial Module CalculationModule
                         ' GetInt(1) resource value.
                         If commandId = BinaryResources.GetInt(75) Then
                             If enabled = True Then
-                                section.Walls(BinaryResources.GetInt(0)).S(stage).an = BinaryResources.GetInt(0)
+                                section.Walls(BinaryResources.GetInt(0)).Stages(stage).an = BinaryResources.GetInt(0)
                             Else
-                                section.Walls(BinaryResources.GetInt(0)).S(stage).an = BinaryResources.GetInt(1)
+                                section.Walls(BinaryResources.GetInt(0)).Stages(stage).an = BinaryResources.GetInt(1)
                             End If
                         End If
 
                         If commandId = BinaryResources.GetInt(76) Then
                             If enabled = True Then
-                                section.Walls(BinaryResources.GetInt(0)).S(stage).an = BinaryResources.GetInt(2)
+                                section.Walls(BinaryResources.GetInt(0)).Stages(stage).an = BinaryResources.GetInt(2)
                             Else
-                                section.Walls(BinaryResources.GetInt(0)).S(stage).an = BinaryResources.GetInt(1)
+                                section.Walls(BinaryResources.GetInt(0)).Stages(stage).an = BinaryResources.GetInt(1)
                             End If
                         End If
 
                         If commandId = BinaryResources.GetInt(43) Then
-                            section.Walls(BinaryResources.GetInt(0)).S(stage).Use_UserTiebackGEOFS = enabled
+                            section.Walls(BinaryResources.GetInt(0)).Stages(stage).Use_UserTiebackGEOFS = enabled
                         End If
 
-                        If commandId = BinaryResources.GetInt(256) Then section.Walls(BinaryResources.GetInt(0)).S(stage).ey = intValue
+                        If commandId = BinaryResources.GetInt(256) Then section.Walls(BinaryResources.GetInt(0)).Stages(stage).ey = intValue
                         Select Case commandId
                             'wall slope Against
-                            Case BinaryResources.GetInt(54) : section.Walls(BinaryResources.GetInt(0)).S(stage).fp = BinaryResources.GetInt(1)
+                            Case BinaryResources.GetInt(54) : section.Walls(BinaryResources.GetInt(0)).Stages(stage).fp = BinaryResources.GetInt(1)
                                 'wall slope With
-                            Case BinaryResources.GetInt(54) + 1 : section.Walls(BinaryResources.GetInt(0)).S(stage).fp = BinaryResources.GetInt(0)
+                            Case BinaryResources.GetInt(54) + 1 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).fp = BinaryResources.GetInt(0)
                                 'no wall slope
-                            Case BinaryResources.GetInt(54) + 2 : section.Walls(BinaryResources.GetInt(0)).S(stage).fp = BinaryResources.GetInt(3)
+                            Case BinaryResources.GetInt(54) + 2 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).fp = BinaryResources.GetInt(3)
                                 'unspecified wall slope
-                            Case BinaryResources.GetInt(54) + 3 : section.Walls(BinaryResources.GetInt(0)).S(stage).fp = BinaryResources.GetInt(2)
+                            Case BinaryResources.GetInt(54) + 3 : section.Walls(BinaryResources.GetInt(0)).Stages(stage).fp = BinaryResources.GetInt(2)
                         End Select
                     End If
 
                     If commandId = BinaryResources.GetInt(77) Then
-                        section.Walls(BinaryResources.GetInt(0)).S(stage).fc.UseWedgeOptimization = enabled
+                        section.Walls(BinaryResources.GetInt(0)).Stages(stage).fc.UseWedgeOptimization = enabled
                     End If
 
                     ' The lining on side GetInt(0) is first made consistent on its own. The larger
@@ -525,9 +525,9 @@ Partial Module CalculationModule
                     ' Together with the earlier all-stages loop, both walls end with "jf" equal to
                     ' enabled whichever copy runs last.
                     For loopStage = BinaryResources.GetInt(1) To stageCount
-                        section.Walls(BinaryResources.GetInt(0)).S(loopStage).jf = enabled
+                        section.Walls(BinaryResources.GetInt(0)).Stages(loopStage).jf = enabled
                         If section.UseRightWall = True And section.GetNumberOfWalls() > BinaryResources.GetInt(1) Then
-                            section.Walls(BinaryResources.GetInt(1)).S(loopStage).jf = section.Walls(BinaryResources.GetInt(0)).S(loopStage).jf
+                            section.Walls(BinaryResources.GetInt(1)).Stages(loopStage).jf = section.Walls(BinaryResources.GetInt(0)).Stages(loopStage).jf
                         End If
                     Next
                 End If
@@ -535,9 +535,9 @@ Partial Module CalculationModule
                 ' section.CurrentStage only.
                 If commandId = BinaryResources.GetInt(68) Then
                     selectedStage = section.CurrentStage
-                    section.Walls(BinaryResources.GetInt(0)).S(selectedStage).jg = enabled
+                    section.Walls(BinaryResources.GetInt(0)).Stages(selectedStage).jg = enabled
                     If section.UseRightWall = True And section.GetNumberOfWalls() > BinaryResources.GetInt(1) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(selectedStage).jg = section.Walls(BinaryResources.GetInt(0)).S(selectedStage).jg
+                        section.Walls(BinaryResources.GetInt(1)).Stages(selectedStage).jg = section.Walls(BinaryResources.GetInt(0)).Stages(selectedStage).jg
                     End If
                 End If
                 ' This block runs without the UseRightWall check, so the wall indexed by GetInt(0)
@@ -548,19 +548,19 @@ Partial Module CalculationModule
                     Select Case commandId
                         'oeration type is UU
                         Case BinaryResources.GetInt(69)
-                            section.Walls(BinaryResources.GetInt(0)).S(selectedStage).UndrainedAnalysis = BinaryResources.GetInt(1)
+                            section.Walls(BinaryResources.GetInt(0)).Stages(selectedStage).UndrainedAnalysis = BinaryResources.GetInt(1)
                             'oeration type is CU
                         Case BinaryResources.GetInt(69) + 1
-                            section.Walls(BinaryResources.GetInt(0)).S(selectedStage).UndrainedAnalysis = BinaryResources.GetInt(0)
+                            section.Walls(BinaryResources.GetInt(0)).Stages(selectedStage).UndrainedAnalysis = BinaryResources.GetInt(0)
                             'Disable
                         Case BinaryResources.GetInt(69) + 2
-                            section.Walls(BinaryResources.GetInt(0)).S(selectedStage).UndrainedAnalysis = BinaryResources.GetInt(3)
+                            section.Walls(BinaryResources.GetInt(0)).Stages(selectedStage).UndrainedAnalysis = BinaryResources.GetInt(3)
                     End Select
                     If section.UseRightWall = True And section.GetNumberOfWalls() > BinaryResources.GetInt(1) Then
-                        section.Walls(BinaryResources.GetInt(1)).S(selectedStage).UndrainedAnalysis = section.Walls(BinaryResources.GetInt(0)).S(selectedStage).UndrainedAnalysis
+                        section.Walls(BinaryResources.GetInt(1)).Stages(selectedStage).UndrainedAnalysis = section.Walls(BinaryResources.GetInt(0)).Stages(selectedStage).UndrainedAnalysis
                     End If
                     If UnitConversions.IsCalculated Then
-                        SummaryTableBuilder.ResetCalculated(section.Walls(BinaryResources.GetInt(1)).S, BinaryResources.GetInt(1), True)
+                        SummaryTableBuilder.ResetCalculated(section.Walls(BinaryResources.GetInt(1)).Stages, BinaryResources.GetInt(1), True)
                     End If
                 End If
             Next
@@ -618,7 +618,7 @@ Partial Module CalculationModule
                     Dim hasWallType As Boolean
                     For i = BinaryResources.GetInt(1) To section.GetNumberOfWalls()
                         For j As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages()
-                            If section.Walls(i).S(j).h = BinaryResources.GetInt(25) Then
+                            If section.Walls(i).Stages(j).h = BinaryResources.GetInt(25) Then
                                 hasWallType = True
                                 ' Exit For leaves only the stage loop. The wall loop goes on to
                                 ' the friction check for this wall.

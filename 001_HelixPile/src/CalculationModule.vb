@@ -160,11 +160,11 @@ Partial Module CalculationModule
         ''' the last point's Y is set, and the other points keep their elevations.
         ''' </summary>
         Public Shared Sub SetSurfaceLevelLeft(ByRef section As SummaryTableBuilder.DesignSection, ByRef level As Double, ByRef stageIndex As Integer, ByRef project As CountryLookup.ProjectModel)
-            Dim lastIndex = section.Walls(BinaryResources.GetInt(1)).S(stageIndex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
-            If SummaryTableBuilder.CheckSurfaceIsLevel(section.Walls(BinaryResources.GetInt(1)).S(stageIndex).LeftSurface) Then
+            Dim lastIndex = section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
+            If SummaryTableBuilder.CheckSurfaceIsLevel(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).LeftSurface) Then
                 section.SetLevelSurface(level, -1, BinaryResources.GetInt(1), stageIndex, stageIndex, project)
             Else
-                section.Walls(BinaryResources.GetInt(1)).S(stageIndex).LeftSurface(lastIndex).Y = level 'SurfaceLevel
+                section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).LeftSurface(lastIndex).Y = level 'SurfaceLevel
             End If
 
             StageArrayUtils.Recheck_StagesAndItems(section, BinaryResources.GetInt(1), project)
@@ -172,23 +172,23 @@ Partial Module CalculationModule
         Public Sub SetSurfaceLevelCenter(ByRef section As SummaryTableBuilder.DesignSection, ByRef level As Double, ByRef stageIndex As Integer, ByRef project As CountryLookup.ProjectModel)
             Dim pointIndex As Integer
             Dim oldLevel As Double
-            If SummaryTableBuilder.CheckSurfaceIsLevel(section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface) Then
+            If SummaryTableBuilder.CheckSurfaceIsLevel(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface) Then
                 section.SetLevelSurface(level, BinaryResources.GetInt(0), BinaryResources.GetInt(1), stageIndex, stageIndex, project)
                 If section.UseRightWall Then section.SetLevelSurface(level, -1, BinaryResources.GetInt(0), stageIndex, stageIndex, project)
             Else
-                oldLevel = section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface(pointIndex).Y
-                section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface(pointIndex).Y = level 'SurfaceLevel
-                SummaryTableBuilder.MoveSurfaceEL(section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface, level - oldLevel)
+                oldLevel = section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface(pointIndex).Y
+                section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface(pointIndex).Y = level 'SurfaceLevel
+                SummaryTableBuilder.MoveSurfaceEL(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface, level - oldLevel)
                 If section.UseRightWall Then
                     ' The second wall's left surface is rebuilt to mirror the first wall's right
                     ' surface, and then its last point is clamped to the second wall.
-                    MatchCenterPointsForTwoWalls(section.Walls(BinaryResources.GetInt(1)).S(stageIndex), section.Walls(BinaryResources.GetInt(0)).S(stageIndex))
-                    Dim lastIndex = section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface.GetUpperBound(BinaryResources.GetInt(1))
+                    MatchCenterPointsForTwoWalls(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex), section.Walls(BinaryResources.GetInt(0)).Stages(stageIndex))
+                    Dim lastIndex = section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface.GetUpperBound(BinaryResources.GetInt(1))
                     ' The clamp keeps the point between MyWall.Top - MyWall.L and MyWall.Top.
                     ' Example: with Top 10 and L 8, a level of 12 becomes 10, and a level of 1
                     ' becomes 2.
-                    section.Walls(BinaryResources.GetInt(0)).S(stageIndex).LeftSurface(lastIndex).Y = Math.Min(section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface(lastIndex).Y, section.Walls(BinaryResources.GetInt(0)).MyWall.Top)
-                    section.Walls(BinaryResources.GetInt(0)).S(stageIndex).LeftSurface(lastIndex).Y = Math.Max(section.Walls(BinaryResources.GetInt(0)).S(stageIndex).LeftSurface(lastIndex).Y, section.Walls(BinaryResources.GetInt(0)).MyWall.Top - section.Walls(BinaryResources.GetInt(0)).MyWall.L)
+                    section.Walls(BinaryResources.GetInt(0)).Stages(stageIndex).LeftSurface(lastIndex).Y = Math.Min(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface(lastIndex).Y, section.Walls(BinaryResources.GetInt(0)).MyWall.Top)
+                    section.Walls(BinaryResources.GetInt(0)).Stages(stageIndex).LeftSurface(lastIndex).Y = Math.Max(section.Walls(BinaryResources.GetInt(0)).Stages(stageIndex).LeftSurface(lastIndex).Y, section.Walls(BinaryResources.GetInt(0)).MyWall.Top - section.Walls(BinaryResources.GetInt(0)).MyWall.L)
                 End If
             End If
             StageArrayUtils.Recheck_StagesAndItems(section, BinaryResources.GetInt(1), project)
@@ -215,19 +215,19 @@ Partial Module CalculationModule
             Select Case wallCount
                 Case 0
                     pointIndex = BinaryResources.GetInt(1)
-                    Dim firstPoint = section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface(pointIndex)
-                    If SummaryTableBuilder.CheckSurfaceIsLevel(section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface) Then
+                    Dim firstPoint = section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface(pointIndex)
+                    If SummaryTableBuilder.CheckSurfaceIsLevel(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface) Then
                         section.SetLevelSurface(level, BinaryResources.GetInt(0), BinaryResources.GetInt(1), stageIndex, stageIndex, project)
                     Else
-                        section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface(pointIndex).Y = level 'SurfaceLevel
+                        section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface(pointIndex).Y = level 'SurfaceLevel
                     End If
                 Case BinaryResources.GetInt(0)
                     pointIndex = BinaryResources.GetInt(1)
-                    Dim firstPoint = section.Walls(BinaryResources.GetInt(0)).S(stageIndex).RightSurface(pointIndex)
-                    If SummaryTableBuilder.CheckSurfaceIsLevel(section.Walls(BinaryResources.GetInt(0)).S(stageIndex).RightSurface) Then
+                    Dim firstPoint = section.Walls(BinaryResources.GetInt(0)).Stages(stageIndex).RightSurface(pointIndex)
+                    If SummaryTableBuilder.CheckSurfaceIsLevel(section.Walls(BinaryResources.GetInt(0)).Stages(stageIndex).RightSurface) Then
                         section.SetLevelSurface(level, BinaryResources.GetInt(0), BinaryResources.GetInt(0), stageIndex, stageIndex, project)
                     Else
-                        section.Walls(BinaryResources.GetInt(0)).S(stageIndex).RightSurface(pointIndex).Y = level
+                        section.Walls(BinaryResources.GetInt(0)).Stages(stageIndex).RightSurface(pointIndex).Y = level
                     End If
             End Select
 
@@ -236,16 +236,16 @@ Partial Module CalculationModule
         End Sub
         Public Sub ExcavateLeft(ByRef section As SummaryTableBuilder.DesignSection, ByRef depth As Double, ByRef stageIndex As Integer, ByRef project As CountryLookup.ProjectModel)
             ' The whole surface is shifted by -depth, not just one point.
-            SummaryTableBuilder.MoveSurfaceEL(section.Walls(BinaryResources.GetInt(1)).S(stageIndex).LeftSurface, -depth)
+            SummaryTableBuilder.MoveSurfaceEL(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).LeftSurface, -depth)
             StageArrayUtils.Recheck_StagesAndItems(section, BinaryResources.GetInt(1), project)
         End Sub
         Public Sub ExcavateRight(ByRef section As SummaryTableBuilder.DesignSection, ByRef depth As Double, ByRef stageIndex As Integer, ByRef project As CountryLookup.ProjectModel)
             ' With a second wall, the right side means the second wall's right surface.
             If section.UseRightWall Then
-                SummaryTableBuilder.MoveSurfaceEL(section.Walls(BinaryResources.GetInt(0)).S(stageIndex).RightSurface, -depth)
+                SummaryTableBuilder.MoveSurfaceEL(section.Walls(BinaryResources.GetInt(0)).Stages(stageIndex).RightSurface, -depth)
                 StageArrayUtils.Recheck_StagesAndItems(section, BinaryResources.GetInt(0), project)
             Else
-                SummaryTableBuilder.MoveSurfaceEL(section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface, -depth)
+                SummaryTableBuilder.MoveSurfaceEL(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface, -depth)
                 StageArrayUtils.Recheck_StagesAndItems(section, BinaryResources.GetInt(1), project)
             End If
         End Sub
@@ -257,22 +257,22 @@ Partial Module CalculationModule
             Dim lastIndex As Integer
 
             If section.UseRightWall Then
-                SummaryTableBuilder.MoveSurfaceEL(section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface, -depth)
+                SummaryTableBuilder.MoveSurfaceEL(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface, -depth)
                 ' The copy writes into the existing LeftSurface without resizing it. The second
                 ' wall's left surface must therefore have at least as many points as the first
                 ' wall's right surface.
-                For i = BinaryResources.GetInt(1) To section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface.GetUpperBound(BinaryResources.GetInt(1))
-                    section.Walls(BinaryResources.GetInt(0)).S(stageIndex).LeftSurface(i).X = section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface(i).X
-                    section.Walls(BinaryResources.GetInt(0)).S(stageIndex).LeftSurface(i).Y = section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface(i).Y
+                For i = BinaryResources.GetInt(1) To section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface.GetUpperBound(BinaryResources.GetInt(1))
+                    section.Walls(BinaryResources.GetInt(0)).Stages(stageIndex).LeftSurface(i).X = section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface(i).X
+                    section.Walls(BinaryResources.GetInt(0)).Stages(stageIndex).LeftSurface(i).Y = section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface(i).Y
                 Next
 
-                lastIndex = section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface.GetUpperBound(BinaryResources.GetInt(1))
-                section.Walls(BinaryResources.GetInt(0)).S(stageIndex).LeftSurface(lastIndex).Y = Math.Min(section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface(lastIndex).Y, section.Walls(BinaryResources.GetInt(0)).MyWall.Top)
-                section.Walls(BinaryResources.GetInt(0)).S(stageIndex).LeftSurface(lastIndex).Y = Math.Max(section.Walls(BinaryResources.GetInt(0)).S(stageIndex).LeftSurface(lastIndex).Y, section.Walls(BinaryResources.GetInt(0)).MyWall.Top - section.Walls(BinaryResources.GetInt(0)).MyWall.L)
+                lastIndex = section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface.GetUpperBound(BinaryResources.GetInt(1))
+                section.Walls(BinaryResources.GetInt(0)).Stages(stageIndex).LeftSurface(lastIndex).Y = Math.Min(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface(lastIndex).Y, section.Walls(BinaryResources.GetInt(0)).MyWall.Top)
+                section.Walls(BinaryResources.GetInt(0)).Stages(stageIndex).LeftSurface(lastIndex).Y = Math.Max(section.Walls(BinaryResources.GetInt(0)).Stages(stageIndex).LeftSurface(lastIndex).Y, section.Walls(BinaryResources.GetInt(0)).MyWall.Top - section.Walls(BinaryResources.GetInt(0)).MyWall.L)
                 StageArrayUtils.Recheck_StagesAndItems(section, BinaryResources.GetInt(1), project)
                 StageArrayUtils.Recheck_StagesAndItems(section, BinaryResources.GetInt(0), project)
             Else
-                SummaryTableBuilder.MoveSurfaceEL(section.Walls(BinaryResources.GetInt(1)).S(stageIndex).RightSurface, -depth)
+                SummaryTableBuilder.MoveSurfaceEL(section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).RightSurface, -depth)
                 StageArrayUtils.Recheck_StagesAndItems(section, BinaryResources.GetInt(1), project)
             End If
         End Sub
@@ -287,12 +287,12 @@ Partial Module CalculationModule
                 section.SetLevelSurface(level, BinaryResources.GetInt(0), wallIndex, stageIndex, stageIndex, project)
                 If wallIndex < wallCount Then section.SetLevelSurface(level, -1, wallIndex + BinaryResources.GetInt(0), stageIndex, stageIndex, project)
             Else
-                section.Walls(wallIndex).S(stageIndex).RightSurface(BinaryResources.GetInt(1)).Y = level
+                section.Walls(wallIndex).Stages(stageIndex).RightSurface(BinaryResources.GetInt(1)).Y = level
                 If wallIndex < wallCount Then
                     ' This wall's left-surface upper bound is used to index the neighbour's left
                     ' surface, so the neighbour needs at least that many points.
-                    Dim lastIndex = section.Walls(wallIndex).S(stageIndex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
-                    section.Walls(wallIndex + BinaryResources.GetInt(0)).S(stageIndex).LeftSurface(lastIndex).Y = level
+                    Dim lastIndex = section.Walls(wallIndex).Stages(stageIndex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
+                    section.Walls(wallIndex + BinaryResources.GetInt(0)).Stages(stageIndex).LeftSurface(lastIndex).Y = level
                 End If
             End If
             StageArrayUtils.Recheck_StagesAndItems(section, wallIndex, project)

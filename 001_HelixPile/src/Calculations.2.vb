@@ -208,7 +208,7 @@ Partial Module Calculations
             For k = 0 To lastStage
                 For i = 0 To MBC.GetUpperBound(0)
                     If Tiebacks(MBC(i)).IsActive(k) Then
-                        If mySection.Walls(0).S(k).UseMultipleCodes Or mySection.Walls(0).S(k).SoilCode_Use Then
+                        If mySection.Walls(0).Stages(k).UseMultipleCodes Or mySection.Walls(0).Stages(k).SoilCode_Use Then
                             DFR_v2 = myCodes.Cases(0).F_ANCH_T
                             F_muhp = myCodes.Cases(0).F_ANCH_P
                             ISbearPlate = True
@@ -238,14 +238,14 @@ Partial Module Calculations
                 End If
 
                 mystr = TiebackCalcs(Tiebacks(iBarC).Index).AllSTR
-                Select Case mySection.Walls(0).S(maxx).TiebackCode
+                Select Case mySection.Walls(0).Stages(maxx).TiebackCode
                     Case 0 'default
                     Case 1 'limit state
-                        mystr = mySection.Walls(0).S(maxx).FS_TiebackSTR
+                        mystr = mySection.Walls(0).Stages(maxx).FS_TiebackSTR
                         Pincreased = True
 
                     Case 2 'alphamethod
-                        mystr = mySection.Walls(0).S(maxx).FS_TiebackSTR
+                        mystr = mySection.Walls(0).Stages(maxx).FS_TiebackSTR
                         If SteelCodes.CodeRecords(mySection.SteelCodeIndex).Check AndAlso Not (SteelCodes.CodeRecords(mySection.SteelCodeIndex).MyCodeSupport Is Nothing) Then
 
                             mystr = SteelCodes.CodeRecords(mySection.SteelCodeIndex).MyCodeSupport.ReturnAlphaTieback(myProject.Slots(Tiebacks(iBarC).Index), mySection.ProjectInfo)
@@ -264,7 +264,7 @@ Partial Module Calculations
             Try
                 If (Tiebacks(MBC(iBarC)).WallIndex < 0) = False And Tiebacks(MBC(iBarC)).WallIndexEnd < 0 Then
                     If Math.Abs(maxF) > 0.001 Then
-                        Tieback_GEO_Redesign(Tiebacks(iBarC), iBarC, TiebackCalcs(Tiebacks(iBarC).Index), mySection.Walls(Tiebacks(MBC(iBarC)).WallIndex).S, myBoring, ExDepth, myunits, True, SLD, myCodes, mySection, myFlag, mySection.Walls(Tiebacks(MBC(iBarC)).WallIndex).BrckData, myProject)
+                        Tieback_GEO_Redesign(Tiebacks(iBarC), iBarC, TiebackCalcs(Tiebacks(iBarC).Index), mySection.Walls(Tiebacks(MBC(iBarC)).WallIndex).Stages, myBoring, ExDepth, myunits, True, SLD, myCodes, mySection, myFlag, mySection.Walls(Tiebacks(MBC(iBarC)).WallIndex).BrckData, myProject)
                         For k = 0 To lastStage
                             For i = 0 To MBC.GetUpperBound(0)
                                 If Tiebacks(MBC(i)).IsActive(k) Then

@@ -196,7 +196,7 @@ Finish:
                 s = sectionIndices(i)
                 For stage = BinaryResources.GetInt(1) To sections(s).GetNumberOfStages() Step BinaryResources.GetInt(0)
                     If sections(s).Supports2(supportIndices(i)).IsActive(stage) Then
-                        If sections(s).Walls(BinaryResources.GetInt(1)).S(stage).UseMultipleCodes Or sections(s).Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Use Then
+                        If sections(s).Walls(BinaryResources.GetInt(1)).Stages(stage).UseMultipleCodes Or sections(s).Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Use Then
                             tempFactor = soilCode.Cases(BinaryResources.GetInt(1)).F_ANCH_T
                             permFactor = soilCode.Cases(BinaryResources.GetInt(1)).F_ANCH_P
                         Else
@@ -229,12 +229,12 @@ Finish:
                 primaryIndex = sections(critSection).Supports2(critSupport).Index
                 count = CInt(tiebacks(primaryIndex).Nstrands)
                 strFactor = tiebacks(primaryIndex).AllSTR
-                Select Case sections(critSection).Walls(BinaryResources.GetInt(1)).S(critStage).StrFactorMode
+                Select Case sections(critSection).Walls(BinaryResources.GetInt(1)).Stages(critStage).StrFactorMode
                     Case 1
-                        strFactor = sections(critSection).Walls(BinaryResources.GetInt(1)).S(critStage).FS_TiebackSTR
+                        strFactor = sections(critSection).Walls(BinaryResources.GetInt(1)).Stages(critStage).FS_TiebackSTR
                         useAlpha = BinaryResources.GetInt(0) <> 0
                     Case 2
-                        strFactor = sections(critSection).Walls(BinaryResources.GetInt(1)).S(critStage).FS_TiebackSTR
+                        strFactor = sections(critSection).Walls(BinaryResources.GetInt(1)).Stages(critStage).FS_TiebackSTR
                         If SteelCodes.CodeRecords(sections(critSection).SteelCodeIndex).UseAlphaTieback AndAlso SteelCodes.CodeRecords(sections(critSection).SteelCodeIndex).AlphaProvider IsNot Nothing Then
                             strFactor = SteelCodes.CodeRecords(sections(critSection).SteelCodeIndex).AlphaProvider.ReturnAlphaTieback(tiebacks(primaryIndex), sections(critSection).ProjectInfo)
                         End If

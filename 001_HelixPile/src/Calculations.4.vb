@@ -52,7 +52,7 @@ Partial Module Calculations
                 For CheckStage = 0 To DS.GetNumberOfStages
                     If DS.Supports2(DoubleRowTieback(RowCount)).IsActive(CheckStage) Then
 
-                        If DS.Walls(0).S(CheckStage).UseMultipleCodes Or DS.Walls(0).S(CheckStage).SoilCode_Use Then
+                        If DS.Walls(0).Stages(CheckStage).UseMultipleCodes Or DS.Walls(0).Stages(CheckStage).SoilCode_Use Then
                             Pallw = xCodesData.Cases(0).F_ANCH_T
                             Pallp = xCodesData.Cases(0).F_ANCH_P
                         Else
@@ -84,12 +84,12 @@ Partial Module Calculations
                 TiebackSelected = DS.Supports2(FindCollectorIndex).Index
                 SelectedSupportCollector = CInt(SteelTiebackList(TiebackSelected).Nstrands)
                 AverageAngle = SteelTiebackList(TiebackSelected).AllSTR
-                Select Case DS.Walls(0).S(FindCollectorStage).ey
+                Select Case DS.Walls(0).Stages(FindCollectorStage).ey
                     Case 1
-                        AverageAngle = DS.Walls(0).S(FindCollectorStage).FS_TiebackSTR
+                        AverageAngle = DS.Walls(0).Stages(FindCollectorStage).FS_TiebackSTR
                         Redesign = True
                     Case 2
-                        AverageAngle = DS.Walls(0).S(FindCollectorStage).FS_TiebackSTR
+                        AverageAngle = DS.Walls(0).Stages(FindCollectorStage).FS_TiebackSTR
                         If CodeRecords(DS.SteelCodeIndex).v AndAlso CodeRecords(DS.SteelCodeIndex).w IsNot Nothing Then
                             AverageAngle = CodeRecords(DS.SteelCodeIndex).w.ReturnAlphaTieback(UNITSBook.Slots(TiebackSelected), DS.ProjectInfo)
                         End If
@@ -265,24 +265,24 @@ Partial Module Calculations
 
                 If Math.Abs(MaxFi) > BinaryResources.GetDouble(8) Then
                     TUCindex = ALLDS(MaxDsIndex).Supports2(FindCollectorIndex).WallIndex
-                    If ALLDS(CheckDsIndex).Walls(0).S(0).UseMultipleCodes Then
-                        For TUC = 0 To ALLDS(MaxDsIndex).Walls(0).S(0).MultCode.Count - 1
-                            If ALLDS(MaxDsIndex).Walls(0).S(0).Mult_Codes(TUC) Then
-                                TempUserCode = ALLDS(MaxDsIndex).Walls(0).S(0).MultCode.Item(TUC).nqv
+                    If ALLDS(CheckDsIndex).Walls(0).Stages(0).UseMultipleCodes Then
+                        For TUC = 0 To ALLDS(MaxDsIndex).Walls(0).Stages(0).MultCode.Count - 1
+                            If ALLDS(MaxDsIndex).Walls(0).Stages(0).Mult_Codes(TUC) Then
+                                TempUserCode = ALLDS(MaxDsIndex).Walls(0).Stages(0).MultCode.Item(TUC).nqv
                                 Exit For
                             End If
                         Next
                     End If
                     ALLDS(CheckDsIndex).Return_TempUserCode(FindCollectorStage, TempUserCode, MyEnvironmentInfo)
-                    Tieback_GEO_Redesign(ALLDS(MaxDsIndex).Supports2(FindCollectorIndex), FindCollectorStage, SteelTiebackList(ALLDS(MaxDsIndex).Supports2(FindCollectorIndex).Index), ALLDS(MaxDsIndex).Walls(ALLDS(MaxDsIndex).Supports2(FindCollectorIndex).WallIndex).S, MyWall, ALLDS(MaxDsIndex).Walls(TUCindex).MyWall, xCodesData, True, SharedDS_List, MyEnvironmentInfo, ALLDS(MaxDsIndex), ALLDS(MaxDsIndex).UseCustomLineMode, ALLDS(MaxDsIndex).Walls(TUCindex).b, ProjectEnvironmentInfo)
+                    Tieback_GEO_Redesign(ALLDS(MaxDsIndex).Supports2(FindCollectorIndex), FindCollectorStage, SteelTiebackList(ALLDS(MaxDsIndex).Supports2(FindCollectorIndex).Index), ALLDS(MaxDsIndex).Walls(ALLDS(MaxDsIndex).Supports2(FindCollectorIndex).WallIndex).Stages, MyWall, ALLDS(MaxDsIndex).Walls(TUCindex).MyWall, xCodesData, True, SharedDS_List, MyEnvironmentInfo, ALLDS(MaxDsIndex), ALLDS(MaxDsIndex).UseCustomLineMode, ALLDS(MaxDsIndex).Walls(TUCindex).Settings, ProjectEnvironmentInfo)
                     ALLfix = Math.Round(ALLDS(MaxDsIndex).Supports2(FindCollectorIndex).Lfix, 3)
                 End If
                 For RowCount = 0 To MySupportDesignForCollector.GetUpperBound(0)
                     CheckDsIndex = CollectorStageIndex(RowCount)
-                    If ALLDS(CheckDsIndex).Walls(0).S(0).UseMultipleCodes Then
-                        For TUC = 0 To ALLDS(CheckDsIndex).Walls(0).S(0).MultCode.Count - 1
-                            If ALLDS(CheckDsIndex).Walls(0).S(0).Mult_Codes(TUC) Then
-                                TempUserCode = ALLDS(CheckDsIndex).Walls(0).S(0).MultCode.Item(TUC).nqv
+                    If ALLDS(CheckDsIndex).Walls(0).Stages(0).UseMultipleCodes Then
+                        For TUC = 0 To ALLDS(CheckDsIndex).Walls(0).Stages(0).MultCode.Count - 1
+                            If ALLDS(CheckDsIndex).Walls(0).Stages(0).Mult_Codes(TUC) Then
+                                TempUserCode = ALLDS(CheckDsIndex).Walls(0).Stages(0).MultCode.Item(TUC).nqv
                                 Exit For
                             End If
                         Next
@@ -410,24 +410,24 @@ Partial Module Calculations
 
                 If Math.Abs(MaxFi) > BinaryResources.GetDouble(8) Then
                     TUCindex = DS.Supports2(FindCollectorIndex).WallIndex
-                    If DS.Walls(0).S(0).UseMultipleCodes Then
-                        For TUC = 0 To DS.Walls(0).S(0).MultCode.Count - 1
-                            If DS.Walls(0).S(0).Mult_Codes(TUC) Then
-                                TempUserCode = DS.Walls(0).S(0).MultCode.Item(TUC).nqv
+                    If DS.Walls(0).Stages(0).UseMultipleCodes Then
+                        For TUC = 0 To DS.Walls(0).Stages(0).MultCode.Count - 1
+                            If DS.Walls(0).Stages(0).Mult_Codes(TUC) Then
+                                TempUserCode = DS.Walls(0).Stages(0).MultCode.Item(TUC).nqv
                                 Exit For
                             End If
                         Next
                     End If
                     DS.Return_TempUserCode(FindCollectorStage, TempUserCode, MyEnvironmentInfo)
-                    Tieback_GEO_Redesign(DS.Supports2(FindCollectorIndex), FindCollectorStage, SteelTiebackList(DS.Supports2(FindCollectorIndex).Index), DS.Walls(DS.Supports2(FindCollectorIndex).WallIndex).S, MyWall, DS.Walls(TUCindex).MyWall, xCodesData, True, SharedDS_List, MyEnvironmentInfo, DS, DS.UseCustomLineMode, DS.Walls(TUCindex).b, ProjectEnvironmentInfo)
+                    Tieback_GEO_Redesign(DS.Supports2(FindCollectorIndex), FindCollectorStage, SteelTiebackList(DS.Supports2(FindCollectorIndex).Index), DS.Walls(DS.Supports2(FindCollectorIndex).WallIndex).Stages, MyWall, DS.Walls(TUCindex).MyWall, xCodesData, True, SharedDS_List, MyEnvironmentInfo, DS, DS.UseCustomLineMode, DS.Walls(TUCindex).Settings, ProjectEnvironmentInfo)
                     ALLfix = Math.Round(DS.Supports2(FindCollectorIndex).Lfix, 3)
 
                 End If
                 For RowCount = 0 To MySupportDesignForCollector.GetUpperBound(0)
-                    If DS.Walls(0).S(0).UseMultipleCodes Then
-                        For TUC = 0 To DS.Walls(0).S(0).MultCode.Count - 1
-                            If DS.Walls(0).S(0).Mult_Codes(TUC) Then
-                                TempUserCode = DS.Walls(0).S(0).MultCode.Item(TUC).nqv
+                    If DS.Walls(0).Stages(0).UseMultipleCodes Then
+                        For TUC = 0 To DS.Walls(0).Stages(0).MultCode.Count - 1
+                            If DS.Walls(0).Stages(0).Mult_Codes(TUC) Then
+                                TempUserCode = DS.Walls(0).Stages(0).MultCode.Item(TUC).nqv
                                 Exit For
                             End If
                         Next

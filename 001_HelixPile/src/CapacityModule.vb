@@ -267,7 +267,7 @@ Module CapacityModule
                             ri.X = 0.5 * (ELs.X + EL2.X)
                             ri.Y = 0.5 * (ELs.Y + EL2.Y)
                             ri.Top = 0.5 * (ELs.Z + EL2.Z)
-                            ri.Length = 0.5 * (Lm + LMEND)
+                            ri.L = 0.5 * (Lm + LMEND)
                             ri.WallSectionIndex = WallSectionIndex
                             ri.Spacing = PROJ.Walls(WallSectionIndex).S
                             ri.Is3D = True
@@ -289,7 +289,7 @@ Module CapacityModule
                                 nc.X = inode2.X
                                 nc.Y = inode2.Y
                                 nc.Top = Find_VALinBetweenX(ii2, 0, ELs.Z, Llen, EL2.Z)
-                                nc.Length = Find_VALinBetweenX(ii2, 0, Lm, Llen, LMEND)
+                                nc.L = Find_VALinBetweenX(ii2, 0, Lm, Llen, LMEND)
                                 nc.WallSectionIndex = WallSectionIndex
                                 nc.ReportMode = 0
                                 nc.Spacing = WallSectionSoilSTD
@@ -321,7 +321,7 @@ Module CapacityModule
                             ws.X = topItems(ii).X
                             ws.Y = topItems(ii).Y
                             ws.Top = topItems(ii).Z
-                            ws.Length = topItems(ii).Z - ITEMsbottom(ii).Z
+                            ws.L = topItems(ii).Z - ITEMsbottom(ii).Z
                             ws.WallSectionIndex = WallSectionIndex
 
 
@@ -348,7 +348,7 @@ Module CapacityModule
                         ws2.X = topItems(cb).X
                         ws2.Y = topItems(cb).Y
                         ws2.Top = topItems(cb).Z
-                        ws2.Length = topItems(cb).Z - ITEMsbottom(cb).Z
+                        ws2.L = topItems(cb).Z - ITEMsbottom(cb).Z
                         ws2.WallSectionIndex = WallSectionIndex
                         ws2.ReportMode = cb
 
@@ -473,14 +473,14 @@ Module CapacityModule
 
                     Dim iSgeo As Integer = Math.Min(iAP1, e2.GetNumberOfStages)
 
-                    e2.Walls(l1).S(iSgeo).Copy(bArray, False, True, True, True)
+                    e2.Walls(l1).Stages(iSgeo).Copy(bArray, False, True, True, True)
 
                     zInt = BinaryResources.GetDouble(9)
 
                     bFS = False
-                    If e2.Walls(0).S(iSgeo).UseWallFS = True Then
+                    If e2.Walls(0).Stages(iSgeo).UseWallFS = True Then
                         bFS = True
-                        zInt = e2.Walls(0).S(iSgeo).FS_STR_Wall
+                        zInt = e2.Walls(0).Stages(iSgeo).FS_STR_Wall
                     End If
 
 
@@ -508,7 +508,7 @@ Module CapacityModule
 
 
                             bKNMS.Top = r.Top
-                            bKNMS.L = r.Length
+                            bKNMS.L = r.L
                             bKNMS.UseRT_Wall = False
 
                             bKNMS.MyWallIndex = r.WallSectionIndex

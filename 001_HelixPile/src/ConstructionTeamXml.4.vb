@@ -203,7 +203,7 @@ Partial Friend Module ConstructionTeamXml
                 .Crews(TYPE).SubCrews(I).Counts(0) = 1
                 SetDefaultCrew(.Crews(TYPE).SubCrews(I).Resources(0), Project, TYPE, I, Settings)
             Next I
-            Redim_ContructionTeamForStages(ConsTeam, StagesData.Walls(0).S)
+            Redim_ContructionTeamForStages(ConsTeam, StagesData.Walls(0).Stages)
 
             Dim NumberOfStages = StagesData.GetNumberOfStages()
             For I = 1 To NumberOfStages

@@ -207,10 +207,10 @@ Partial Friend Module ConstructionTeamXml
         Next
 
         Try
-            Redim_ContructionTeamForStages(team_setup, ATYPE.Walls(0).S)
+            Redim_ContructionTeamForStages(team_setup, ATYPE.Walls(0).Stages)
             idx_5 = team_setup.Crews(0).IsActive.GetUpperBound(0)
         Catch ex As Exception
-            Redim_ContructionTeamForStages(team_setup, ATYPE.Walls(0).S)
+            Redim_ContructionTeamForStages(team_setup, ATYPE.Walls(0).Stages)
             idx_5 = team_setup.Crews(0).IsActive.GetUpperBound(0)
         End Try
 

@@ -48,7 +48,7 @@ Partial Module ConstructionTeamXml
         stages(BinaryResources.GetInt(1)).Stage_StartDate = Today
         stages(BinaryResources.GetInt(1)).Stage_EndDate = stages(BinaryResources.GetInt(1)).Stage_StartDate
         stages(BinaryResources.GetInt(1)).Stage_Duration = BinaryResources.GetDouble(195)
-        stages(BinaryResources.GetInt(1)).Stage_EndDate = DateAdd(CType(BinaryResources.GetInt(15), DateInterval), section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).Stage_Duration, stages(BinaryResources.GetInt(1)).Stage_StartDate)
+        stages(BinaryResources.GetInt(1)).Stage_EndDate = DateAdd(CType(BinaryResources.GetInt(15), DateInterval), section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).Stage_Duration, stages(BinaryResources.GetInt(1)).Stage_StartDate)
         stages(BinaryResources.GetInt(1)).Stage_Overlap = BinaryResources.GetDouble(8)
 
         If lastStage > BinaryResources.GetInt(1) Then
@@ -61,7 +61,7 @@ Partial Module ConstructionTeamXml
                 stages(I).Stage_StartDate = stages(I - BinaryResources.GetInt(0)).Stage_EndDate
                 stages(I).Stage_StartDate = DateAdd(CType(BinaryResources.GetInt(15), DateInterval), -stages(I).Stage_Overlap, stages(I - BinaryResources.GetInt(0)).Stage_EndDate)
                 stages(I).Stage_Duration = BinaryResources.GetDouble(195)
-                stages(I).Stage_EndDate = DateAdd(CType(BinaryResources.GetInt(15), DateInterval), section.Walls(BinaryResources.GetInt(1)).S(I).Stage_Duration, stages(I).Stage_StartDate)
+                stages(I).Stage_EndDate = DateAdd(CType(BinaryResources.GetInt(15), DateInterval), section.Walls(BinaryResources.GetInt(1)).Stages(I).Stage_Duration, stages(I).Stage_StartDate)
             Next
 
         End If

@@ -280,7 +280,7 @@ Partial Module CostReports
 
             For i = 0 To StageWall.Anchors.Count - 1
                 If StageWall.Anchors(i).IsActive(iStage) Then
-                    StageCost_WallElement(AreaConffordam, Areawork, StageWall.Anchors(i), Inputs, C_walls, StageWall.Walls(0).S, iStage, Excavation, units, StageWall.Anchors(i).WallIndex, StageWall, bPrimary, uil_HasAtleastOneWallBeenAdded, Project)
+                    StageCost_WallElement(AreaConffordam, Areawork, StageWall.Anchors(i), Inputs, C_walls, StageWall.Walls(0).Stages, iStage, Excavation, units, StageWall.Anchors(i).WallIndex, StageWall, bPrimary, uil_HasAtleastOneWallBeenAdded, Project)
                 End If
             Next i
         End If

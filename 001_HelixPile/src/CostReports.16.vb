@@ -520,7 +520,7 @@ DeleteDoubles:
 
         For j = 0 To Sa
             ' Deepest excavation below the base wall top reached in any stage from 0 to Sa.
-            Excav_Elev = Math.Max(Excav_Elev, EXTRAINF.Walls(0).MyWall.Top - EXTRAINF.Walls(0).S(j).GetExcavationLevel())
+            Excav_Elev = Math.Max(Excav_Elev, EXTRAINF.Walls(0).MyWall.Top - EXTRAINF.Walls(0).Stages(j).GetExcavationLevel())
         Next
         If EXTRAINF.BaseWallIsActive(0, Sa) Then
             Wsection = EXTRAINF.GetWallSection(0, GI)
@@ -529,33 +529,33 @@ DeleteDoubles:
             K_tstX = INST
             K_Bar_tstX = MAT
             Wsection = EXTRAINF.GetWallSection(0, GI)
-            Call CostCalc_Wall(K_tstX, K_Bar_tstX, Wsection, S_Wall_Props, Stages(Sa).PileLayerData, Stages, Sa, Soil, s_out, EXTRAINF.Walls(0).nvl, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(0).b, EXTRAINF.Walls(0).MyWall.L, EXTRAINF.Walls(0).MyWall, GI)
+            Call CostCalc_Wall(K_tstX, K_Bar_tstX, Wsection, S_Wall_Props, Stages(Sa).PileLayerData, Stages, Sa, Soil, s_out, EXTRAINF.Walls(0).nvl, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(0).Settings, EXTRAINF.Walls(0).MyWall.L, EXTRAINF.Walls(0).MyWall, GI)
         End If
 
         Dim wi As Integer
         If EXTRAINF.GetNumberOfWalls() > 0 Then
             For wi = 1 To EXTRAINF.GetNumberOfWalls()
                 For j = 0 To Sa
-                    Excav_Elev_W = Math.Max(Excav_Elev_W, EXTRAINF.Walls(1).MyWall.Top - EXTRAINF.Walls(wi).b.RES.EL(EXTRAINF.Walls(wi).b.RES.bb(j)))
+                    Excav_Elev_W = Math.Max(Excav_Elev_W, EXTRAINF.Walls(1).MyWall.Top - EXTRAINF.Walls(wi).Settings.RES.EL(EXTRAINF.Walls(wi).Settings.RES.bb(j)))
                 Next
                 If EXTRAINF.BaseWallIsActive(1, Sa) Then
                     Wsection = EXTRAINF.GetWallSection(wi, GI)
-                    Call Calculate_Wall_Quantities(Wsection, EXTRAINF.Walls(wi).S(Sa).PileLayerData, S_Wall_Props, Soil, S_Wall_Props.Use_Length, s_out, Excav_Elev_W, EXTRAINF.Walls(1).nvl, EXTRAINF.Walls(1).MyWall.L, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(wi).MyWall, GI)
+                    Call Calculate_Wall_Quantities(Wsection, EXTRAINF.Walls(wi).Stages(Sa).PileLayerData, S_Wall_Props, Soil, S_Wall_Props.Use_Length, s_out, Excav_Elev_W, EXTRAINF.Walls(1).nvl, EXTRAINF.Walls(1).MyWall.L, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(wi).MyWall, GI)
                 End If
                 ' Quantities of wall wi are added into the base wall's stage Sa data, so the
                 ' totals gather in Walls(0).
-                Call COST_Add_WallQuantities(EXTRAINF.Walls(0).S(Sa).PileLayerData, EXTRAINF.Walls(wi).S(Sa).PileLayerData)
+                Call COST_Add_WallQuantities(EXTRAINF.Walls(0).Stages(Sa).PileLayerData, EXTRAINF.Walls(wi).Stages(Sa).PileLayerData)
                 Dim K_tstX, K_Bar_tstX As Double
                 K_tstX = INST
                 K_Bar_tstX = MAT
 
                 Wsection = EXTRAINF.GetWallSection(wi, GI)
-                Call CostCalc_Wall(K_tstX, K_Bar_tstX, Wsection, S_Wall_Props, EXTRAINF.Walls(wi).S(Sa).PileLayerData, EXTRAINF.Walls(wi).S, Sa, Soil, s_out, EXTRAINF.Walls(1).nvl, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(wi).b, EXTRAINF.Walls(wi).MyWall.L, EXTRAINF.Walls(wi).MyWall, GI)
-                Call COST_Add_WallStageCost(EXTRAINF.Walls(0).S(Sa).PileLayerData, EXTRAINF.Walls(wi).S(Sa).PileLayerData)
+                Call CostCalc_Wall(K_tstX, K_Bar_tstX, Wsection, S_Wall_Props, EXTRAINF.Walls(wi).Stages(Sa).PileLayerData, EXTRAINF.Walls(wi).Stages, Sa, Soil, s_out, EXTRAINF.Walls(1).nvl, False, Wall_Block, NonWall_Water, EXTRAINF.Walls(wi).Settings, EXTRAINF.Walls(wi).MyWall.L, EXTRAINF.Walls(wi).MyWall, GI)
+                Call COST_Add_WallStageCost(EXTRAINF.Walls(0).Stages(Sa).PileLayerData, EXTRAINF.Walls(wi).Stages(Sa).PileLayerData)
             Next
         End If
         ' Runs after all walls are merged into Walls(0), so it sees the combined quantities.
-        Call Cost_AddAllWallElements(EXTRAINF, Sa, S_Wall_Props, EXTRAINF.Walls(0).S(Sa).PileLayerData, INST, MAT, Soil, s_out, Wall_Block, NonWall_Water, GI)
+        Call Cost_AddAllWallElements(EXTRAINF, Sa, S_Wall_Props, EXTRAINF.Walls(0).Stages(Sa).PileLayerData, INST, MAT, Soil, s_out, Wall_Block, NonWall_Water, GI)
 
         Call Calculate_NonWallStagesCostAndAddTotal(Sa, Stages, Supports, Prof, Soil, S_Wall_Props, s_out, EXTRAINF, Wall_Block, NonWall_Water, GI, INST, MAT, STRUT_N, ANCHOR_N)
 

@@ -35,13 +35,13 @@ Partial Module CostReports
         ' wall top give a depth of 0.
         For p = 0 To stage
 
-            Deep_exc = Math.Max(Deep_exc, section.Walls(0).MyWall.Top - section.Walls(0).S(p).GetExcavationLevel)
+            Deep_exc = Math.Max(Deep_exc, section.Walls(0).MyWall.Top - section.Walls(0).Stages(p).GetExcavationLevel)
         Next p
 
         If section.BaseWallIsActive(0, stage) Then 'trick
             Calculate_Wall_Quantities(wall, stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Deep_exc, section.Walls(0).nvl, section.Walls(0).MyWall.L, False, flag, wallState, section.Walls(0).MyWall, project)
 
-            CostCalc_Wall(ms, mi, wall, inputs, stages(stage).PileLayerData, stages, stage, boring, projectInfo, section.Walls(0).nvl, False, flag, wallState, section.Walls(0).b, section.Walls(0).MyWall.L, section.Walls(0).MyWall, project)
+            CostCalc_Wall(ms, mi, wall, inputs, stages(stage).PileLayerData, stages, stage, boring, projectInfo, section.Walls(0).nvl, False, flag, wallState, section.Walls(0).Settings, section.Walls(0).MyWall.L, section.Walls(0).MyWall, project)
         End If
 
         If section.GetNumberOfWalls() > 0 Then
@@ -49,42 +49,42 @@ Partial Module CostReports
             ' GetNumberOfWalls + 1 entries.
             For I = 1 To (section.GetNumberOfWalls)
                 For p = 0 To stage
-                    Exc_L = Math.Max(Exc_L, section.Walls(1).MyWall.Top - section.Walls(I).b.RES.EL(section.Walls(I).b.RES.bb(p)))
+                    Exc_L = Math.Max(Exc_L, section.Walls(1).MyWall.Top - section.Walls(I).Settings.RES.EL(section.Walls(I).Settings.RES.bb(p)))
                 Next p
                 ' When this wall uses the same section as the base wall, the passed-in wall object
                 ' is reused. Otherwise its own section is fetched.
                 If section.MyWall(I).MyWallIndex = section.MyWall(0).MyWallIndex Then
 
                     If section.BaseWallIsActive(I, stage) Then
-                        Calculate_Wall_Quantities(wall, section.Walls(I).S(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).nvl, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
+                        Calculate_Wall_Quantities(wall, section.Walls(I).Stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).nvl, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
                         ' Quantities are summed into the base wall after Calculate_Wall_Quantities
                         ' has filled wall I. Each call adds to the target again, so running this
                         ' twice double counts.
-                        Call COST_Add_WallQuantities(section.Walls(0).S(stage).PileLayerData, section.Walls(I).S(stage).PileLayerData)
-                        CostCalc_Wall(ms, mi, wall, inputs, section.Walls(I).S(stage).PileLayerData, section.Walls(I).S, stage, boring, projectInfo, section.Walls(1).nvl, False, flag, wallState, section.Walls(I).b, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
+                        Call COST_Add_WallQuantities(section.Walls(0).Stages(stage).PileLayerData, section.Walls(I).Stages(stage).PileLayerData)
+                        CostCalc_Wall(ms, mi, wall, inputs, section.Walls(I).Stages(stage).PileLayerData, section.Walls(I).Stages, stage, boring, projectInfo, section.Walls(1).nvl, False, flag, wallState, section.Walls(I).Settings, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
                     End If
                 Else
 
                     If section.BaseWallIsActive(I, stage) Then
                         Dim theWall As WallDesign.Wall = section.GetWallSection(I, project)
-                        Calculate_Wall_Quantities(theWall, section.Walls(I).S(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).nvl, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
-                        Call COST_Add_WallQuantities(section.Walls(0).S(stage).PileLayerData, section.Walls(I).S(stage).PileLayerData)
+                        Calculate_Wall_Quantities(theWall, section.Walls(I).Stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).nvl, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
+                        Call COST_Add_WallQuantities(section.Walls(0).Stages(stage).PileLayerData, section.Walls(I).Stages(stage).PileLayerData)
                         theWall = section.GetWallSection(I, project)
-                        CostCalc_Wall(ms, mi, theWall, inputs, section.Walls(I).S(stage).PileLayerData, section.Walls(I).S, stage, boring, projectInfo, section.Walls(1).nvl, False, flag, wallState, section.Walls(I).b, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
+                        CostCalc_Wall(ms, mi, theWall, inputs, section.Walls(I).Stages(stage).PileLayerData, section.Walls(I).Stages, stage, boring, projectInfo, section.Walls(1).nvl, False, flag, wallState, section.Walls(I).Settings, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
                     End If
                 End If
 
 
                 ' Wall I's costs are added into the base wall only after CostCalc_Wall has filled
                 ' them. Cost_AddAllWallElements then reads the combined totals.
-                Call COST_Add_WallStageCost(section.Walls(0).S(stage).PileLayerData, section.Walls(I).S(stage).PileLayerData)
+                Call COST_Add_WallStageCost(section.Walls(0).Stages(stage).PileLayerData, section.Walls(I).Stages(stage).PileLayerData)
             Next I
         End If
 
 
         ' This must run after every wall has been added to the base wall, because it works from
         ' the combined totals.
-        Call Cost_AddAllWallElements(section, stage, inputs, section.Walls(0).S(stage).PileLayerData, ms, mi, boring, projectInfo, flag, wallState, project)
+        Call Cost_AddAllWallElements(section, stage, inputs, section.Walls(0).Stages(stage).PileLayerData, ms, mi, boring, projectInfo, flag, wallState, project)
 
         'ανα φαση
         Call Calculate_NonWallStagesCostAndAddTotal(stage, stages, supports, flowSettings, boring, inputs, projectInfo, section, flag, wallState, project, ms, mi, strutSections, tiebacks)
@@ -141,48 +141,48 @@ Partial Module CostReports
 
                 If stage = 0 Then
                     ' True marks an additional wall, where the base wall above passes False.
-                    Call Calc_Exc_COST(ms, mi, stage, stage, section.Walls(I).S(stage).PileLayerData, inputs, section.Walls(I).S, section.Walls(I).MyWall, boring, projectInfo, True, project)
+                    Call Calc_Exc_COST(ms, mi, stage, stage, section.Walls(I).Stages(stage).PileLayerData, inputs, section.Walls(I).Stages, section.Walls(I).MyWall, boring, projectInfo, True, project)
                 ElseIf stage > 0 Then
 
-                    Call Calc_Exc_COST(ms, mi, stage, (stage - 1), section.Walls(I).S(stage).PileLayerData, inputs, section.Walls(I).S, section.Walls(I).MyWall, boring, projectInfo, True, project)
+                    Call Calc_Exc_COST(ms, mi, stage, (stage - 1), section.Walls(I).Stages(stage).PileLayerData, inputs, section.Walls(I).Stages, section.Walls(I).MyWall, boring, projectInfo, True, project)
 
                 End If
                 ' These excavation sums go into Walls(0).S(stage). They reach the same record as
                 ' stages(stage) only when stages is section.Walls(0).S, as it is when called from
                 ' CalculateDScostDefinedWsec.
-                section.Walls(0).S(stage).PileLayerData.Factor94 += section.Walls(I).S(stage).PileLayerData.Factor94
-                section.Walls(0).S(stage).PileLayerData.Factor100 += section.Walls(I).S(stage).PileLayerData.Factor100
-                section.Walls(0).S(stage).PileLayerData.Factor95 += section.Walls(I).S(stage).PileLayerData.Factor95
-                section.Walls(0).S(stage).PileLayerData.Factor101 += section.Walls(I).S(stage).PileLayerData.Factor101
-                section.Walls(0).S(stage).PileLayerData.Factor97 += section.Walls(I).S(stage).PileLayerData.Factor97
-                section.Walls(0).S(stage).PileLayerData.Factor103 += section.Walls(I).S(stage).PileLayerData.Factor103
-                section.Walls(0).S(stage).PileLayerData.Factor98 += section.Walls(I).S(stage).PileLayerData.Factor98
-                section.Walls(0).S(stage).PileLayerData.Factor104 += section.Walls(I).S(stage).PileLayerData.Factor104
-                section.Walls(0).S(stage).PileLayerData.Factor96 += section.Walls(I).S(stage).PileLayerData.Factor96
-                section.Walls(0).S(stage).PileLayerData.Factor102 += section.Walls(I).S(stage).PileLayerData.Factor102
-                section.Walls(0).S(stage).PileLayerData.Factor93 += section.Walls(I).S(stage).PileLayerData.Factor93
-                section.Walls(0).S(stage).PileLayerData.Factor99 += section.Walls(I).S(stage).PileLayerData.Factor99
+                section.Walls(0).Stages(stage).PileLayerData.Factor94 += section.Walls(I).Stages(stage).PileLayerData.Factor94
+                section.Walls(0).Stages(stage).PileLayerData.Factor100 += section.Walls(I).Stages(stage).PileLayerData.Factor100
+                section.Walls(0).Stages(stage).PileLayerData.Factor95 += section.Walls(I).Stages(stage).PileLayerData.Factor95
+                section.Walls(0).Stages(stage).PileLayerData.Factor101 += section.Walls(I).Stages(stage).PileLayerData.Factor101
+                section.Walls(0).Stages(stage).PileLayerData.Factor97 += section.Walls(I).Stages(stage).PileLayerData.Factor97
+                section.Walls(0).Stages(stage).PileLayerData.Factor103 += section.Walls(I).Stages(stage).PileLayerData.Factor103
+                section.Walls(0).Stages(stage).PileLayerData.Factor98 += section.Walls(I).Stages(stage).PileLayerData.Factor98
+                section.Walls(0).Stages(stage).PileLayerData.Factor104 += section.Walls(I).Stages(stage).PileLayerData.Factor104
+                section.Walls(0).Stages(stage).PileLayerData.Factor96 += section.Walls(I).Stages(stage).PileLayerData.Factor96
+                section.Walls(0).Stages(stage).PileLayerData.Factor102 += section.Walls(I).Stages(stage).PileLayerData.Factor102
+                section.Walls(0).Stages(stage).PileLayerData.Factor93 += section.Walls(I).Stages(stage).PileLayerData.Factor93
+                section.Walls(0).Stages(stage).PileLayerData.Factor99 += section.Walls(I).Stages(stage).PileLayerData.Factor99
 
-                section.Walls(0).S(stage).PileLayerData.Factor84 += section.Walls(I).S(stage).PileLayerData.Factor84
-                section.Walls(0).S(stage).PileLayerData.Factor86 += section.Walls(I).S(stage).PileLayerData.Factor86
+                section.Walls(0).Stages(stage).PileLayerData.Factor84 += section.Walls(I).Stages(stage).PileLayerData.Factor84
+                section.Walls(0).Stages(stage).PileLayerData.Factor86 += section.Walls(I).Stages(stage).PileLayerData.Factor86
 
-                section.Walls(0).S(stage).PileLayerData.Factor77 += section.Walls(I).S(stage).PileLayerData.Factor77
-                section.Walls(0).S(stage).PileLayerData.Factor89 += section.Walls(I).S(stage).PileLayerData.Factor89
+                section.Walls(0).Stages(stage).PileLayerData.Factor77 += section.Walls(I).Stages(stage).PileLayerData.Factor77
+                section.Walls(0).Stages(stage).PileLayerData.Factor89 += section.Walls(I).Stages(stage).PileLayerData.Factor89
 
-                section.Walls(0).S(stage).PileLayerData.Factor80 += section.Walls(I).S(stage).PileLayerData.Factor80
-                section.Walls(0).S(stage).PileLayerData.Factor91 += section.Walls(I).S(stage).PileLayerData.Factor91
+                section.Walls(0).Stages(stage).PileLayerData.Factor80 += section.Walls(I).Stages(stage).PileLayerData.Factor80
+                section.Walls(0).Stages(stage).PileLayerData.Factor91 += section.Walls(I).Stages(stage).PileLayerData.Factor91
 
-                section.Walls(0).S(stage).PileLayerData.Factor82 += section.Walls(I).S(stage).PileLayerData.Factor82
-                section.Walls(0).S(stage).PileLayerData.Factor92 += section.Walls(I).S(stage).PileLayerData.Factor92
+                section.Walls(0).Stages(stage).PileLayerData.Factor82 += section.Walls(I).Stages(stage).PileLayerData.Factor82
+                section.Walls(0).Stages(stage).PileLayerData.Factor92 += section.Walls(I).Stages(stage).PileLayerData.Factor92
 
-                section.Walls(0).S(stage).PileLayerData.Factor83 += section.Walls(I).S(stage).PileLayerData.Factor83
-                section.Walls(0).S(stage).PileLayerData.Factor90 += section.Walls(I).S(stage).PileLayerData.Factor90
-                section.Walls(0).S(stage).PileLayerData.Factor81 += section.Walls(I).S(stage).PileLayerData.Factor81
+                section.Walls(0).Stages(stage).PileLayerData.Factor83 += section.Walls(I).Stages(stage).PileLayerData.Factor83
+                section.Walls(0).Stages(stage).PileLayerData.Factor90 += section.Walls(I).Stages(stage).PileLayerData.Factor90
+                section.Walls(0).Stages(stage).PileLayerData.Factor81 += section.Walls(I).Stages(stage).PileLayerData.Factor81
 
-                section.Walls(0).S(stage).PileLayerData.Factor85 += section.Walls(I).S(stage).PileLayerData.Factor85
+                section.Walls(0).Stages(stage).PileLayerData.Factor85 += section.Walls(I).Stages(stage).PileLayerData.Factor85
 
-                section.Walls(0).S(stage).PileLayerData.Factor76 += section.Walls(I).S(stage).PileLayerData.Factor76
-                section.Walls(0).S(stage).PileLayerData.Factor75 += section.Walls(I).S(stage).PileLayerData.Factor75
+                section.Walls(0).Stages(stage).PileLayerData.Factor76 += section.Walls(I).Stages(stage).PileLayerData.Factor76
+                section.Walls(0).Stages(stage).PileLayerData.Factor75 += section.Walls(I).Stages(stage).PileLayerData.Factor75
             Next I
         End If
 
@@ -196,19 +196,19 @@ Partial Module CostReports
             For I = 1 To (section.GetNumberOfWalls)
 
                 If stage = 0 Then
-                    Call Calculate_DewateringCosts(ms, mi, section.Walls(I).MyWall, stage, stage, section.Walls(I).S(stage).PileLayerData, inputs, section.Walls(I).S, False)
+                    Call Calculate_DewateringCosts(ms, mi, section.Walls(I).MyWall, stage, stage, section.Walls(I).Stages(stage).PileLayerData, inputs, section.Walls(I).Stages, False)
                 ElseIf stage > 0 Then
-                    Call Calculate_DewateringCosts(ms, mi, section.Walls(I).MyWall, stage, (stage - 1), section.Walls(I).S(stage).PileLayerData, inputs, section.Walls(I).S, False)
+                    Call Calculate_DewateringCosts(ms, mi, section.Walls(I).MyWall, stage, (stage - 1), section.Walls(I).Stages(stage).PileLayerData, inputs, section.Walls(I).Stages, False)
                 End If
                 ' Dewatering sums go straight into stages(stage), not into Walls(0).S(stage) as
                 ' the excavation sums above do.
-                stages(stage).PileLayerData.Factor108 += section.Walls(I).S(stage).PileLayerData.Factor108
-                stages(stage).PileLayerData.Factor105 += section.Walls(I).S(stage).PileLayerData.Factor105
-                stages(stage).PileLayerData.Factor116 += section.Walls(I).S(stage).PileLayerData.Factor116
-                stages(stage).PileLayerData.Factor117 += section.Walls(I).S(stage).PileLayerData.Factor117
-                stages(stage).PileLayerData.Factor106 += section.Walls(I).S(stage).PileLayerData.Factor106
-                stages(stage).PileLayerData.Factor115 += section.Walls(I).S(stage).PileLayerData.Factor115
-                stages(stage).PileLayerData.Factor114 += section.Walls(I).S(stage).PileLayerData.Factor114
+                stages(stage).PileLayerData.Factor108 += section.Walls(I).Stages(stage).PileLayerData.Factor108
+                stages(stage).PileLayerData.Factor105 += section.Walls(I).Stages(stage).PileLayerData.Factor105
+                stages(stage).PileLayerData.Factor116 += section.Walls(I).Stages(stage).PileLayerData.Factor116
+                stages(stage).PileLayerData.Factor117 += section.Walls(I).Stages(stage).PileLayerData.Factor117
+                stages(stage).PileLayerData.Factor106 += section.Walls(I).Stages(stage).PileLayerData.Factor106
+                stages(stage).PileLayerData.Factor115 += section.Walls(I).Stages(stage).PileLayerData.Factor115
+                stages(stage).PileLayerData.Factor114 += section.Walls(I).Stages(stage).PileLayerData.Factor114
 
             Next I
         End If
@@ -251,10 +251,10 @@ Partial Module CostReports
         ' entries. Walls(0).S is passed as the stage list, so totals and per-wall sums share
         ' records.
         For ib = 0 To (section.GetNumberOfStages)
-            Call Calculate_StageCostDefinedWallSection0(ib, section.Walls(0).S, section.Supports2, section.Walls(0).c, project.Borings(section.BoringIndex), project.cp(0), section.ProjectInfo, section, False, 0.0, project, wall, strutSections, tiebacks)
+            Call Calculate_StageCostDefinedWallSection0(ib, section.Walls(0).Stages, section.Supports2, section.Walls(0).GroundWater, project.Borings(section.BoringIndex), project.cp(0), section.ProjectInfo, section, False, 0.0, project, wall, strutSections, tiebacks)
 
             ' jh is set only after the stage has been fully costed.
-            section.Walls(0).S(ib).jh = True
+            section.Walls(0).Stages(ib).jh = True
         Next ib
     End Sub
 
@@ -280,16 +280,16 @@ Partial Module CostReports
 
         For p = 0 To stage
 
-            Deep_exc = Math.Max(Deep_exc, section.Walls(0).MyWall.Top - section.Walls(0).S(p).GetExcavationLevel)
+            Deep_exc = Math.Max(Deep_exc, section.Walls(0).MyWall.Top - section.Walls(0).Stages(p).GetExcavationLevel)
         Next p
         If section.BaseWallIsActive(0, stage) Then 'trick
             Calculate_Wall_Quantities(wall, stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Deep_exc, section.Walls(0).nvl, section.Walls(0).MyWall.L, False, flag, wallState, section.Walls(0).MyWall, project)
-            CostCalc_Wall(ms, mi, wall, inputs, stages(stage).PileLayerData, stages, stage, boring, projectInfo, section.Walls(0).nvl, False, flag, wallState, section.Walls(0).b, section.Walls(0).MyWall.L, section.Walls(0).MyWall, project)
+            CostCalc_Wall(ms, mi, wall, inputs, stages(stage).PileLayerData, stages, stage, boring, projectInfo, section.Walls(0).nvl, False, flag, wallState, section.Walls(0).Settings, section.Walls(0).MyWall.L, section.Walls(0).MyWall, project)
         End If
         If section.GetNumberOfWalls() > 0 Then
             For I = 1 To (section.GetNumberOfWalls)
                 For p = 0 To stage
-                    Exc_L = Math.Max(Exc_L, section.Walls(1).MyWall.Top - section.Walls(I).b.RES.EL(section.Walls(I).b.RES.bb(p)))
+                    Exc_L = Math.Max(Exc_L, section.Walls(1).MyWall.Top - section.Walls(I).Settings.RES.EL(section.Walls(I).Settings.RES.bb(p)))
                 Next p
                 ' Unlike Calculate_StageCost, only the quantity step here is gated by the active
                 ' check. Summing and costing run for every wall.
@@ -297,31 +297,31 @@ Partial Module CostReports
 
                     If section.MyWall(I).MyWallIndex = section.MyWall(0).MyWallIndex Then
 
-                        Calculate_Wall_Quantities(wall, section.Walls(I).S(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).nvl, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
+                        Calculate_Wall_Quantities(wall, section.Walls(I).Stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).nvl, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
 
                     Else
                         Dim theWall As WallDesign.Wall = section.GetWallSection(I, project)
-                        Calculate_Wall_Quantities(theWall, section.Walls(I).S(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).nvl, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
+                        Calculate_Wall_Quantities(theWall, section.Walls(I).Stages(stage).PileLayerData, inputs, boring, inputs.Use_Length, projectInfo, Exc_L, section.Walls(1).nvl, section.Walls(1).MyWall.L, False, flag, wallState, section.Walls(I).MyWall, project)
                     End If
                 End If
 
-                Call COST_Add_WallQuantities(section.Walls(0).S(stage).PileLayerData, section.Walls(I).S(stage).PileLayerData)
+                Call COST_Add_WallQuantities(section.Walls(0).Stages(stage).PileLayerData, section.Walls(I).Stages(stage).PileLayerData)
 
                 If section.MyWall(I).MyWallIndex = section.MyWall(0).MyWallIndex Then
-                    CostCalc_Wall(ms, mi, wall, inputs, section.Walls(I).S(stage).PileLayerData, section.Walls(I).S, stage, boring, projectInfo, section.Walls(1).nvl, False, flag, wallState, section.Walls(I).b, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
+                    CostCalc_Wall(ms, mi, wall, inputs, section.Walls(I).Stages(stage).PileLayerData, section.Walls(I).Stages, stage, boring, projectInfo, section.Walls(1).nvl, False, flag, wallState, section.Walls(I).Settings, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
 
                 Else
 
                     Dim theWall As WallDesign.Wall = section.GetWallSection(I, project)
-                    CostCalc_Wall(ms, mi, theWall, inputs, section.Walls(I).S(stage).PileLayerData, section.Walls(I).S, stage, boring, projectInfo, section.Walls(1).nvl, False, flag, wallState, section.Walls(I).b, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
+                    CostCalc_Wall(ms, mi, theWall, inputs, section.Walls(I).Stages(stage).PileLayerData, section.Walls(I).Stages, stage, boring, projectInfo, section.Walls(1).nvl, False, flag, wallState, section.Walls(I).Settings, section.Walls(I).MyWall.L, section.Walls(I).MyWall, project)
 
                 End If
 
-                Call COST_Add_WallStageCost(section.Walls(0).S(stage).PileLayerData, section.Walls(I).S(stage).PileLayerData)
+                Call COST_Add_WallStageCost(section.Walls(0).Stages(stage).PileLayerData, section.Walls(I).Stages(stage).PileLayerData)
             Next I
         End If
 
-        Call Cost_AddAllWallElements(section, stage, inputs, section.Walls(0).S(stage).PileLayerData, ms, mi, boring, projectInfo, flag, wallState, project)
+        Call Cost_AddAllWallElements(section, stage, inputs, section.Walls(0).Stages(stage).PileLayerData, ms, mi, boring, projectInfo, flag, wallState, project)
         'ανα φαση
         Call Calculate_NonWallStagesCostAndAddTotal(stage, stages, supports, flowSettings, boring, inputs, projectInfo, section, flag, wallState, project, ms, mi, strutSections, tiebacks)
 

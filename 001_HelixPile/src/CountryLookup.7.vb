@@ -354,7 +354,7 @@ Partial Module CountryLookup
                         If DesignSections(parentIndex).GetNumberOfWalls() > 0 Then
                             For wallIndex As Integer = 1 To DesignSections(parentIndex).GetNumberOfWalls()
                                 For stageIndex = 0 To DesignSections(parentIndex).GetNumberOfStages()
-                                    DesignSections(childIndex).Walls(wallIndex).S(stageIndex).g = DesignSections(parentIndex).Walls(wallIndex).S(stageIndex).g
+                                    DesignSections(childIndex).Walls(wallIndex).Stages(stageIndex).g = DesignSections(parentIndex).Walls(wallIndex).Stages(stageIndex).g
                                 Next
                             Next
                         End If

@@ -21,7 +21,7 @@ Partial Module DebrisLoadModule
             Dim WaterDamningWaterHeight As Double
             Dim CedRectLinear As Double
             Dim ELfloodHeight As Double
-            Dim WriteElLeft As Boolean = StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings.IsCoastal()
+            Dim WriteElLeft As Boolean = StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings.IsCoastal()
             Dim vFloodFactor As Double = SoilCodeCaseRet.ReturnFloodWallFactor(WriteElLeft, True)
             If IsErosionLoading Then
                 vFloodFactor *= BinaryResources.GetDouble(9) / MultiForWaterLoading
@@ -31,10 +31,10 @@ Partial Module DebrisLoadModule
             End If
             Dim WallX As Double = StageSoeRet.Walls(SoeIndexSL).MyWall.X
             Dim VesselSoe As Integer = -1
-            Select Case StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings.WallSideMode
+            Select Case StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings.WallSideMode
                 Case 0
-                    VesselSoe = StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).DR_Side
-                    If StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).DR_Side = 0 Then
+                    VesselSoe = StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).DR_Side
+                    If StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).DR_Side = 0 Then
                         VesselSoe = -1
                     End If
                 Case 1
@@ -46,43 +46,43 @@ Partial Module DebrisLoadModule
                 WallX = GeometryHelpers.Array_FindMin(StageSoeRet.Walls(SoeIndexSL).nvl.x)
             End If
             Dim ELWaterLeft As Double, ELWaterRight As Double
-            StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).GetLeftRightWaterElev(ELWaterLeft, ELWaterRight, WallX)
+            StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).GetLeftRightWaterElev(ELWaterLeft, ELWaterRight, WallX)
             Select Case VesselSoe
                 Case -1
                     ELt = ELWaterLeft
-                    GroundSurface = StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).GetSurfaceELleft()
+                    GroundSurface = StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).GetSurfaceELleft()
                 Case 1
                     ELt = ELWaterRight
-                    GroundSurface = StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).GetSurfaceELright()
+                    GroundSurface = StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).GetSurfaceELright()
             End Select
             If Not (ELt <= GroundSurface) Then
                 ELfloodHeight = ELt - GroundSurface
 
-                MyXML.Add_SimpleText(My.ResourcesString.CalcFloodForceOnWallBelowGrade3 & CStr(SoeIndexSL) & My.ResourcesString.CalcFloodForceOnWallBelowGrade4 & StageSoeRet.Walls(0).S(SoeIndexST).Name)
+                MyXML.Add_SimpleText(My.ResourcesString.CalcFloodForceOnWallBelowGrade3 & CStr(SoeIndexSL) & My.ResourcesString.CalcFloodForceOnWallBelowGrade4 & StageSoeRet.Walls(0).Stages(SoeIndexST).Name)
                 MyXML.Add_SimpleEqual(My.ResourcesString.CalcFloodForceOnWallBelowGrade7, My.ResourcesString.CalcFloodForceOnWallBelowGrade8, System.Math.Round(ELt, BinaryResources.GetInt(2)), StageSoeRet.ProjectInfo.pan)
                 MyXML.Add_SimpleEqual(My.ResourcesString.CalcFloodForceOnWallBelowGrade7, My.ResourcesString.CalcFloodForceOnWallBelowGrade9, System.Math.Round(GroundSurface, BinaryResources.GetInt(2)), StageSoeRet.ProjectInfo.pan)
                 MyXML.Add_TwoParameterSubtract(My.ResourcesString.CalcFloodForceOnWallBelowGrade12, My.ResourcesString.CalcFloodForceOnWallBelowGrade13, My.ResourcesString.CalcFloodForceOnWallBelowGrade7, My.ResourcesString.CalcFloodForceOnWallBelowGrade8, My.ResourcesString.CalcFloodForceOnWallBelowGrade7, My.ResourcesString.CalcFloodForceOnWallBelowGrade9, System.Math.Round(ELfloodHeight, BinaryResources.GetInt(2)), StageSoeRet.ProjectInfo.pan)
-                VelFb = GetFloodVelocityMax(StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings, ELfloodHeight, StageSoeRet.ProjectInfo, MyXML)
+                VelFb = GetFloodVelocityMax(StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings, ELfloodHeight, StageSoeRet.ProjectInfo, MyXML)
                 UB = SoilStageSoe.RES.EL.GetUpperBound(0)
                 ReDim FloodPress(UB)
                 ReDim DragPress(UB)
                 CdTarget = VelFb
                 WritingPhase = StageSoeRet.ProjectInfo.pan & My.ResourcesString.CalcFloodForceOnWallBelowGrade10
-                Select Case StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings.WaterVelocityDistribution
+                Select Case StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings.WaterVelocityDistribution
                     Case 0
                         MyXML.Add_SimpleEqual(My.ResourcesString.CalcFloodForceOnWallBelowGrade11, My.ResourcesString.CalcFloodForceOnWallBelowGrade18, System.Math.Round(CdTarget, BinaryResources.GetInt(2)), WritingPhase & My.ResourcesString.CalcFloodForceOnWallBelowGrade1)
                     Case 1
                         CdTarget = BinaryResources.GetDouble(8)
                         MyXML.Add_SimpleEqual(My.ResourcesString.CalcFloodForceOnWallBelowGrade11, My.ResourcesString.CalcFloodForceOnWallBelowGrade18, My.ResourcesString.CalcFloodForceOnWallBelowGrade15, My.ResourcesString.CalcFloodForceOnWallBelowGrade16)
                     Case 2
-                        CdTarget = StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings.VbasePercent * VelFb / BinaryResources.GetDouble(88)
-                        MyXML.Add_TwoParameterMultiply(My.ResourcesString.CalcFloodForceOnWallBelowGrade11, My.ResourcesString.CalcFloodForceOnWallBelowGrade18, CStr(System.Math.Round(StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings.VbasePercent, BinaryResources.GetInt(2))) & My.ResourcesString.CalcFloodForceOnWallBelowGrade17, "", My.ResourcesString.CalcFloodForceOnWallBelowGrade11, My.ResourcesString.CalcFloodForceOnWallBelowGrade14, System.Math.Round(CdTarget, BinaryResources.GetInt(2)), My.ResourcesString.CalcFloodForceOnWallBelowGrade19)
+                        CdTarget = StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings.VbasePercent * VelFb / BinaryResources.GetDouble(88)
+                        MyXML.Add_TwoParameterMultiply(My.ResourcesString.CalcFloodForceOnWallBelowGrade11, My.ResourcesString.CalcFloodForceOnWallBelowGrade18, CStr(System.Math.Round(StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings.VbasePercent, BinaryResources.GetInt(2))) & My.ResourcesString.CalcFloodForceOnWallBelowGrade17, "", My.ResourcesString.CalcFloodForceOnWallBelowGrade11, My.ResourcesString.CalcFloodForceOnWallBelowGrade14, System.Math.Round(CdTarget, BinaryResources.GetInt(2)), My.ResourcesString.CalcFloodForceOnWallBelowGrade19)
                 End Select
                 CedRectLinear = BinaryResources.GetDouble(11)
                 CdElCheck = BinaryResources.GetDouble(11)
 
                 FloodWaterVelocity = StageSoeRet.Water(0).g
-                Select Case StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings.DragCoefficientMode
+                Select Case StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings.DragCoefficientMode
                     Case 1
                         Dim Length As Double = BinaryResources.GetDouble(86)
                         Select Case StageSoeRet.ShapeType
@@ -96,11 +96,11 @@ Partial Module DebrisLoadModule
                         CedRectLinear = DragCoefficientRectlinearStructures(Length, ELfloodHeight)
                         MyXML.Add_SimpleEqual(My.ResourcesString.CalcFloodForceOnWallBelowGrade2, My.ResourcesString.CalcFloodForceOnWallBelowGrade12, System.Math.Round(CedRectLinear, BinaryResources.GetInt(2)), My.ResourcesString.CalcFloodForceOnWallBelowGrade20)
                     Case 0
-                        CedRectLinear = StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings.DragCoefficient
+                        CedRectLinear = StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings.DragCoefficient
                         MyXML.Add_SimpleEqual(My.ResourcesString.CalcFloodForceOnWallBelowGrade2, My.ResourcesString.CalcFloodForceOnWallBelowGrade12, System.Math.Round(CedRectLinear, BinaryResources.GetInt(2)), My.ResourcesString.CalcFloodForceOnWallBelowGrade6)
                     Case 2
                 End Select
-                If StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings.DragCoefficientMode = BinaryResources.GetInt(3) Then
+                If StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings.DragCoefficientMode = BinaryResources.GetInt(3) Then
                     ReDim DebrisImpactLoadingVeloctiy(UB)
                     MyXML.Add_SimpleEqual(My.ResourcesString.CalcFloodForceOnWallBelowGrade2, My.ResourcesString.CalcFloodForceOnWallBelowGrade5, System.Math.Round(CdElCheck, BinaryResources.GetInt(2)), My.ResourcesString.CalcFloodForceOnWallBelowGrade21)
 
@@ -139,10 +139,10 @@ Partial Module DebrisLoadModule
                     MyXML.Add_SimpleEqual(My.ResourcesString.CalcFloodForceOnWallBelowGrade22, My.ResourcesString.CalcFloodForceOnWallBelowGrade23, System.Math.Round(LDebrisDamning, BinaryResources.GetInt(2)), StageSoeRet.ProjectInfo.pan & My.ResourcesString.CalcFloodForceOnWallBelowGrade24)
                     ClosureFactor = Ccx_DebrisDamningClosureRatio(LDebrisDamning, StageSoeRet.ProjectInfo, MyXML)
                     WaterDamningWaterHeight = GroundSurface
-                    Select Case StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings.DebrisDamningHeightMode
+                    Select Case StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings.DebrisDamningHeightMode
                         Case 1
-                            WaterDamningWaterHeight = ELt - StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings.DebrisHeightUser
-                            MyXML.Add_SimpleEqual(My.ResourcesString.CalcFloodForceOnWallBelowGrade25, My.ResourcesString.CalcFloodForceOnWallBelowGrade26, System.Math.Round(StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings.DebrisHeightUser, BinaryResources.GetInt(2)), StageSoeRet.ProjectInfo.pan & My.ResourcesString.CalcFloodForceOnWallBelowGrade27)
+                            WaterDamningWaterHeight = ELt - StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings.DebrisHeightUser
+                            MyXML.Add_SimpleEqual(My.ResourcesString.CalcFloodForceOnWallBelowGrade25, My.ResourcesString.CalcFloodForceOnWallBelowGrade26, System.Math.Round(StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings.DebrisHeightUser, BinaryResources.GetInt(2)), StageSoeRet.ProjectInfo.pan & My.ResourcesString.CalcFloodForceOnWallBelowGrade27)
                             WaterDamningWaterHeight = Math.Max(WaterDamningWaterHeight, GroundSurface)
                             MyXML.Add_TwoParameterSubtract(My.ResourcesString.CalcFloodForceOnWallBelowGrade7, My.ResourcesString.CalcFloodForceOnWallBelowGrade26, My.ResourcesString.CalcFloodForceOnWallBelowGrade7, My.ResourcesString.CalcFloodForceOnWallBelowGrade8, My.ResourcesString.CalcFloodForceOnWallBelowGrade25, My.ResourcesString.CalcFloodForceOnWallBelowGrade26, System.Math.Round(WaterDamningWaterHeight, BinaryResources.GetInt(2)), StageSoeRet.ProjectInfo.pan & My.ResourcesString.CalcFloodForceOnWallBelowGrade28)
                         Case Else
@@ -208,8 +208,8 @@ Partial Module DebrisLoadModule
                             Next
                     End Select
                 End If
-                If StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings.DebrisImpactMode > 0 And ELfloodHeight > BinaryResources.GetDouble(8) Then
-                    AdjustVesselImpactLoad(StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).FloodSettings, ELfloodHeight, SoeIndexSL, StageSoeRet, SoeIndexST, VesselSoe, StageSoeRet.Walls(SoeIndexSL).S(SoeIndexST).MyXML)
+                If StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings.DebrisImpactMode > 0 And ELfloodHeight > BinaryResources.GetDouble(8) Then
+                    AdjustVesselImpactLoad(StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).FloodSettings, ELfloodHeight, SoeIndexSL, StageSoeRet, SoeIndexST, VesselSoe, StageSoeRet.Walls(SoeIndexSL).Stages(SoeIndexST).MyXML)
                 End If
             End If
         End Sub

@@ -10,21 +10,21 @@ Friend Module DeepSectionConverter
 
         For g As Integer = 0 To section.GetNumberOfStages
             Dim left As New sPolylineType("left-boundary", "55")
-            For Each p In section.Walls(0).S(g).nqu
+            For Each p In section.Walls(0).Stages(g).nqu
                 left.addVertex(New sVertexType(p.X, p.Y, 8))
             Next
             generator.surfacesLeft.Add(left)
 
 
             Dim center As New sPolylineType("CenterBD", "55")
-            For Each p In section.Walls(0).S(g).b
+            For Each p In section.Walls(0).Stages(g).b
                 center.addVertex(New sVertexType(p.X, p.Y, 8))
             Next
             generator.surfacesMid.Add(center)
 
             Dim right As New sPolylineType("right-boundary", "55")
             If section.UseRightWall Then
-                For Each p In section.Walls(1).S(g).b
+                For Each p In section.Walls(1).Stages(g).b
                     right.addVertex(New sVertexType(p.X, p.Y, 8))
                 Next
                 generator.surfacesRight.Add(right)
@@ -74,7 +74,7 @@ Friend Module DeepSectionConverter
         generator.piLeft = section.ProjectInfo.Left
         generator.piRight = section.ProjectInfo.Right
 
-        Dim activeSolver As WallAnalysis.WallSolver = section.Walls(0).b
+        Dim activeSolver As WallAnalysis.WallSolver = section.Walls(0).Settings
 
 
         Dim wall0 As WallAnalysis.RetainingWall = section.Walls(0).MyWall
@@ -114,7 +114,7 @@ Friend Module DeepSectionConverter
         End If
 
         If section.UseRightWall Then
-            Dim passiveDesignSection As WallAnalysis.WallSolver = section.Walls(1).b
+            Dim passiveDesignSection As WallAnalysis.WallSolver = section.Walls(1).Settings
             Dim passiveWall As WallAnalysis.RetainingWall = section.Walls(1).MyWall
             If passiveDesignSection.RES.EL IsNot Nothing Then
                 For ib As Integer = 0 To passiveDesignSection.RES.EL.Length - 1

@@ -215,7 +215,7 @@ Module EarthPressureModule
         End Sub
         Public Shared Function ReturnStiffnessFactor(ByRef ListOfWalls As SummaryTableBuilder.DesignSection, ByRef WorkStageIndex As Integer, ByRef wsIndex As Integer, ByRef Walls() As WallDesign.Wall)
             Dim myStiffnessFactor As Double = BinaryResources.GetDouble(50)
-            If ListOfWalls.Walls(WorkStageIndex).S(wsIndex).fa Then
+            If ListOfWalls.Walls(WorkStageIndex).Stages(wsIndex).fa Then
                 myStiffnessFactor = System.Math.Max(myStiffnessFactor, ReturnStiffnessFactor(Walls(ListOfWalls.MyWallIndex(WorkStageIndex))))
             End If
             If ListOfWalls.Anchors IsNot Nothing Then

@@ -181,13 +181,13 @@ Partial Public Class FRM_HelicalWizard
         xx.RedimPreserveStaging(NumStages)
 
         For h = 0 To NumStages
-            If xx.Walls(0).S(h) Is Nothing Then xx.Walls(0).S(h) = New StageListHelpers.StageSettings
-            xx.Walls(0).S(h).LeftSurface = New GraphDrawing2.DataPoint(BinaryResources.GetInt(3) - 1) {}
+            If xx.Walls(0).Stages(h) Is Nothing Then xx.Walls(0).Stages(h) = New StageListHelpers.StageSettings
+            xx.Walls(0).Stages(h).LeftSurface = New GraphDrawing2.DataPoint(BinaryResources.GetInt(3) - 1) {}
 
-            xx.Walls(0).S(h).LeftSurface(0).X = xx.ProjectInfo.Left
-            xx.Walls(0).S(h).LeftSurface(1).X = xx.ProjectInfo.Right
-            xx.Walls(0).S(h).LeftSurface(0).Y = CountryLookup.Project3D.Borings(xx.BoringIndex).EL(1)
-            xx.Walls(0).S(h).LeftSurface(1).Y = xx.Walls(0).S(h).LeftSurface(0).Y
+            xx.Walls(0).Stages(h).LeftSurface(0).X = xx.ProjectInfo.Left
+            xx.Walls(0).Stages(h).LeftSurface(1).X = xx.ProjectInfo.Right
+            xx.Walls(0).Stages(h).LeftSurface(0).Y = CountryLookup.Project3D.Borings(xx.BoringIndex).EL(1)
+            xx.Walls(0).Stages(h).LeftSurface(1).Y = xx.Walls(0).Stages(h).LeftSurface(0).Y
 
 
         Next
@@ -297,7 +297,7 @@ Partial Public Class FRM_HelicalWizard
         Dim z = xx.Anchors3(0).ZCoordinate - CDbl(ThirdTextBox.Text)
         For h = 0 To NumStages
 
-            xx.Walls(0).S(h).WaterData.Z = z
+            xx.Walls(0).Stages(h).WaterData.Z = z
 
         Next
 
@@ -315,86 +315,86 @@ Partial Public Class FRM_HelicalWizard
         xx.IncludeInReport = True
 
         For h = 0 To NumStages
-            xx.Walls(0).S(h).RightSurface = Nothing
-            xx.Walls(0).S(h).Name = My.Resources.S_StageNamemini & CStr(h)
+            xx.Walls(0).Stages(h).RightSurface = Nothing
+            xx.Walls(0).Stages(h).Name = My.Resources.S_StageNamemini & CStr(h)
             cd = CountryLookup.GeneralInfo()
-            xx.Walls(0).S(h).GeneralInfo = New PileAnalysisModule3.PileAnalysisSettings(cd)
-            xx.Walls(0).S(h).GeneralInfo.PerformDepthAnalysis = AutoDepthRadio.Checked
-            xx.Walls(0).S(h).GeneralInfo.PerformSettlementAnalysis = EstimatePyCheckBox.Checked
-            xx.Walls(0).S(h).GeneralInfo.ExamineDesignLife = ExamineCorrosionCheckBox.Checked
-            xx.Walls(0).S(h).GeneralInfo.TimeDesign = CDbl(CodeTextBox.Text)
-            xx.Walls(0).S(h).GeneralInfo.CorrosionApproach = CodeComboBox.SelectedIndex
+            xx.Walls(0).Stages(h).GeneralInfo = New PileAnalysisModule3.PileAnalysisSettings(cd)
+            xx.Walls(0).Stages(h).GeneralInfo.PerformDepthAnalysis = AutoDepthRadio.Checked
+            xx.Walls(0).Stages(h).GeneralInfo.PerformSettlementAnalysis = EstimatePyCheckBox.Checked
+            xx.Walls(0).Stages(h).GeneralInfo.ExamineDesignLife = ExamineCorrosionCheckBox.Checked
+            xx.Walls(0).Stages(h).GeneralInfo.TimeDesign = CDbl(CodeTextBox.Text)
+            xx.Walls(0).Stages(h).GeneralInfo.CorrosionApproach = CodeComboBox.SelectedIndex
 
-            xx.Walls(0).S(h).GeneralInfo.ConsiderDisturbanceEffects = ConsiderDisturbanceEffectsCheckBox.Checked
+            xx.Walls(0).Stages(h).GeneralInfo.ConsiderDisturbanceEffects = ConsiderDisturbanceEffectsCheckBox.Checked
 
-            xx.Walls(0).S(h).GeneralInfo.UseAlternateBearingLimit = True
-            xx.Walls(0).S(h).GeneralInfo.IncludeShaftFriction = SecondCheckBox.Checked
-            If PipeSquareGroutedRadio.Checked Then xx.Walls(0).S(h).GeneralInfo.IncludeShaftFriction = True
-            xx.Walls(0).S(h).GeneralInfo.Shaft_Friction_Method = CfaTypeCombo.SelectedIndex
-            xx.Walls(0).S(h).GeneralInfo.UseShaftDisturbanceFactor = False
-            xx.Walls(0).S(h).GeneralInfo.ReferenceLoad = BinaryResources.GetDouble(9)
+            xx.Walls(0).Stages(h).GeneralInfo.UseAlternateBearingLimit = True
+            xx.Walls(0).Stages(h).GeneralInfo.IncludeShaftFriction = SecondCheckBox.Checked
+            If PipeSquareGroutedRadio.Checked Then xx.Walls(0).Stages(h).GeneralInfo.IncludeShaftFriction = True
+            xx.Walls(0).Stages(h).GeneralInfo.Shaft_Friction_Method = CfaTypeCombo.SelectedIndex
+            xx.Walls(0).Stages(h).GeneralInfo.UseShaftDisturbanceFactor = False
+            xx.Walls(0).Stages(h).GeneralInfo.ReferenceLoad = BinaryResources.GetDouble(9)
 
-            xx.Walls(0).S(h).GeneralInfo.Adhesion.Adhesion_Mode = OffsetComboBox.SelectedIndex
+            xx.Walls(0).Stages(h).GeneralInfo.Adhesion.Adhesion_Mode = OffsetComboBox.SelectedIndex
 
-            xx.Walls(0).S(h).GeneralInfo.PileRiskRating.RiskMethod = CmbRiskBased.SelectedIndex
+            xx.Walls(0).Stages(h).GeneralInfo.PileRiskRating.RiskMethod = CmbRiskBased.SelectedIndex
 
-            xx.Walls(0).S(h).IncludeInReport = True
-
-
-            xx.Walls(0).S(h).GeneralInfo.PileSTRcode = PipeMaterialCombo.SelectedIndex - 1
-            xx.Walls(0).S(h).GeneralInfo.Use_AdditionalMultipliersOnShaft = False
-            xx.Walls(0).S(h).GeneralInfo.MULT_Shaft_Cohesion = BinaryResources.GetDouble(9)
-            xx.Walls(0).S(h).GeneralInfo.MULT_Shaft_Friction = BinaryResources.GetDouble(9)
-            xx.Walls(0).S(h).GeneralInfo.BearingCapacityFormulation = Me.FormulationCombo.SelectedIndex
+            xx.Walls(0).Stages(h).IncludeInReport = True
 
 
-            xx.Walls(0).S(h).GeneralInfo.BearingCapEquation = Me.ConeTypeCombo.SelectedIndex
-            xx.Walls(0).S(h).GeneralInfo.Settlement_EXP_Rf = BinaryResources.GetDouble(247)
+            xx.Walls(0).Stages(h).GeneralInfo.PileSTRcode = PipeMaterialCombo.SelectedIndex - 1
+            xx.Walls(0).Stages(h).GeneralInfo.Use_AdditionalMultipliersOnShaft = False
+            xx.Walls(0).Stages(h).GeneralInfo.MULT_Shaft_Cohesion = BinaryResources.GetDouble(9)
+            xx.Walls(0).Stages(h).GeneralInfo.MULT_Shaft_Friction = BinaryResources.GetDouble(9)
+            xx.Walls(0).Stages(h).GeneralInfo.BearingCapacityFormulation = Me.FormulationCombo.SelectedIndex
+
+
+            xx.Walls(0).Stages(h).GeneralInfo.BearingCapEquation = Me.ConeTypeCombo.SelectedIndex
+            xx.Walls(0).Stages(h).GeneralInfo.Settlement_EXP_Rf = BinaryResources.GetDouble(247)
             If AutoDepthRadio.Checked Then
-                xx.Walls(0).S(h).GeneralInfo.DeltaDepth = Convert.ToDouble(WidthUpDown.Value)
-                xx.Walls(0).S(h).GeneralInfo.MaxDepth = Convert.ToDouble(DepthUpDown.Value)
+                xx.Walls(0).Stages(h).GeneralInfo.DeltaDepth = Convert.ToDouble(WidthUpDown.Value)
+                xx.Walls(0).Stages(h).GeneralInfo.MaxDepth = Convert.ToDouble(DepthUpDown.Value)
             Else
-                xx.Walls(0).S(h).GeneralInfo.DeltaDepth = Convert.ToDouble(WidthUpDown.Value)
-                xx.Walls(0).S(h).GeneralInfo.MaxDepth = Convert.ToDouble(DepthUpDown.Value)
+                xx.Walls(0).Stages(h).GeneralInfo.DeltaDepth = Convert.ToDouble(WidthUpDown.Value)
+                xx.Walls(0).Stages(h).GeneralInfo.MaxDepth = Convert.ToDouble(DepthUpDown.Value)
             End If
             xx.SPTindex = CmbSpts.SelectedIndex - 1
 
             If InsertDefaultCodeMultipliers Then
 
-                xx.Walls(0).S(h).GeneralInfo.Soil_EstimateE_FromSPT = True
-                xx.Walls(0).S(h).GeneralInfo.Soil_EstimateSu_FromSPT = True
-                xx.Walls(0).S(h).GeneralInfo.SoilFrictionFromSPT = BinaryResources.GetInt(3)
-                xx.Walls(0).S(h).GeneralInfo.BearingCapEquation = BinaryResources.GetInt(3)
+                xx.Walls(0).Stages(h).GeneralInfo.Soil_EstimateE_FromSPT = True
+                xx.Walls(0).Stages(h).GeneralInfo.Soil_EstimateSu_FromSPT = True
+                xx.Walls(0).Stages(h).GeneralInfo.SoilFrictionFromSPT = BinaryResources.GetInt(3)
+                xx.Walls(0).Stages(h).GeneralInfo.BearingCapEquation = BinaryResources.GetInt(3)
             Else
-                xx.Walls(0).S(h).GeneralInfo.Soil_EstimateE_FromSPT = False
-                xx.Walls(0).S(h).GeneralInfo.Soil_EstimateSu_FromSPT = False
-                xx.Walls(0).S(h).GeneralInfo.SoilFrictionFromSPT = 0
-                xx.Walls(0).S(h).GeneralInfo.SoilFrictionFromSPT = 0
-                If xx.Walls(0).S(h).GeneralInfo.BearingCapEquation <> BinaryResources.GetInt(3) Then spt = ConeTypeCombo.SelectedIndex
-                xx.Walls(0).S(h).GeneralInfo.BearingCapEquation = spt
+                xx.Walls(0).Stages(h).GeneralInfo.Soil_EstimateE_FromSPT = False
+                xx.Walls(0).Stages(h).GeneralInfo.Soil_EstimateSu_FromSPT = False
+                xx.Walls(0).Stages(h).GeneralInfo.SoilFrictionFromSPT = 0
+                xx.Walls(0).Stages(h).GeneralInfo.SoilFrictionFromSPT = 0
+                If xx.Walls(0).Stages(h).GeneralInfo.BearingCapEquation <> BinaryResources.GetInt(3) Then spt = ConeTypeCombo.SelectedIndex
+                xx.Walls(0).Stages(h).GeneralInfo.BearingCapEquation = spt
 
 
             End If
 
-            xx.Walls(0).S(h).GeneralInfo.IncludeTipResistance = True
-            xx.Walls(0).S(h).GeneralInfo.DefineCapFromSettlement = True
-            xx.Walls(0).S(h).GeneralInfo.Settlement_Shaft_RM = BinaryResources.GetDouble(15)
-            xx.Walls(0).S(h).GeneralInfo.Settlement_Shaft_EXP = BinaryResources.GetDouble(9)
+            xx.Walls(0).Stages(h).GeneralInfo.IncludeTipResistance = True
+            xx.Walls(0).Stages(h).GeneralInfo.DefineCapFromSettlement = True
+            xx.Walls(0).Stages(h).GeneralInfo.Settlement_Shaft_RM = BinaryResources.GetDouble(15)
+            xx.Walls(0).Stages(h).GeneralInfo.Settlement_Shaft_EXP = BinaryResources.GetDouble(9)
 
-            xx.Walls(0).S(h).GeneralInfo.Multipliers.HeadIsFixedForRotation = LoadCheckBox2.Checked
-            xx.Walls(0).S(h).GeneralInfo.Multipliers.AnalysisType = 0
+            xx.Walls(0).Stages(h).GeneralInfo.Multipliers.HeadIsFixedForRotation = LoadCheckBox2.Checked
+            xx.Walls(0).Stages(h).GeneralInfo.Multipliers.AnalysisType = 0
             If LoadCheckBox1.Checked Then
-                xx.Walls(0).S(h).GeneralInfo.Multipliers.AnalysisType = 1
+                xx.Walls(0).Stages(h).GeneralInfo.Multipliers.AnalysisType = 1
             End If
 
-            xx.Walls(0).S(h).GeneralInfo.CPT_fsSideMethod = CmbBm.SelectedIndex
-            xx.Walls(0).S(h).GeneralInfo.CPT_TipMethod = CmbSecond.SelectedIndex
-            xx.Walls(0).S(h).GeneralInfo.CPT_fs_PercentToUpper = CDbl(MainTextBox.Text)
+            xx.Walls(0).Stages(h).GeneralInfo.CPT_fsSideMethod = CmbBm.SelectedIndex
+            xx.Walls(0).Stages(h).GeneralInfo.CPT_TipMethod = CmbSecond.SelectedIndex
+            xx.Walls(0).Stages(h).GeneralInfo.CPT_fs_PercentToUpper = CDbl(MainTextBox.Text)
 
-            xx.Walls(0).S(h).GeneralInfo.UseMaximumUpliftQultAsPercentageOfSVE = ChkLimitTension.Checked
-            xx.Walls(0).S(h).GeneralInfo.PercentMaxUpliftSVE = CDbl(RiskTextBox.Text)
-            xx.Walls(0).S(h).GeneralInfo.Settlement_UseForOptimization = xx.Walls(0).S(h).GeneralInfo.PerformSettlementAnalysis
-            xx.Walls(0).S(h).WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
+            xx.Walls(0).Stages(h).GeneralInfo.UseMaximumUpliftQultAsPercentageOfSVE = ChkLimitTension.Checked
+            xx.Walls(0).Stages(h).GeneralInfo.PercentMaxUpliftSVE = CDbl(RiskTextBox.Text)
+            xx.Walls(0).Stages(h).GeneralInfo.Settlement_UseForOptimization = xx.Walls(0).Stages(h).GeneralInfo.PerformSettlementAnalysis
+            xx.Walls(0).Stages(h).WaveSettings = New WaveAnalysisModule.WaveAnalysisSettings
 
         Next
 
@@ -404,11 +404,11 @@ Partial Public Class FRM_HelicalWizard
             If xx.Anchors3(0).Pile.PileInstallMethod = BinaryResources.GetInt(15) Then
 
                 For h = 0 To xx.Stages.Count - 1
-                    xx.Walls(0).S(h).GeneralInfo.UseSoilBonds = True
+                    xx.Walls(0).Stages(h).GeneralInfo.UseSoilBonds = True
                 Next
             Else
                 For h = 0 To xx.Stages.Count - 1
-                    xx.Walls(0).S(h).GeneralInfo.UseSoilBonds = False
+                    xx.Walls(0).Stages(h).GeneralInfo.UseSoilBonds = False
                 Next
             End If
         End If
@@ -425,8 +425,8 @@ Partial Public Class FRM_HelicalWizard
         End If
 
         For h = 0 To NumStages
-            xx.Walls(0).S(h).GeneralInfo.Settlement_Aeffect = GroutStrength
-            xx.Walls(0).S(h).GeneralInfo.IncludeShaftFriction = oGrout_Is_Rigid
+            xx.Walls(0).Stages(h).GeneralInfo.Settlement_Aeffect = GroutStrength
+            xx.Walls(0).Stages(h).GeneralInfo.IncludeShaftFriction = oGrout_Is_Rigid
 
         Next
         cd = CountryLookup.GeneralInfo()
@@ -455,11 +455,11 @@ Partial Public Class FRM_HelicalWizard
         For h = 0 To NumStages
 
 
-            xx.Walls(0).S(h).GeneralInfo.FS_HelicalBearing = CDbl(ProtectionValueTextBox.Text)
-            xx.Walls(0).S(h).GeneralInfo.FS_HelicalShaft = CDbl(ProtectionTextBox.Text)
-            xx.Walls(0).S(h).Use_UserTiebackSTRFS = True
-            xx.Walls(0).S(h).FS_STR_Wall = CDbl(ProtectionNoteTextBox.Text)
-            xx.Walls(0).S(h).FS_TiebackSTR = Math.Round(BinaryResources.GetDouble(9) / xx.Walls(0).S(h).FS_STR_Wall, BinaryResources.GetInt(15))
+            xx.Walls(0).Stages(h).GeneralInfo.FS_HelicalBearing = CDbl(ProtectionValueTextBox.Text)
+            xx.Walls(0).Stages(h).GeneralInfo.FS_HelicalShaft = CDbl(ProtectionTextBox.Text)
+            xx.Walls(0).Stages(h).Use_UserTiebackSTRFS = True
+            xx.Walls(0).Stages(h).FS_STR_Wall = CDbl(ProtectionNoteTextBox.Text)
+            xx.Walls(0).Stages(h).FS_TiebackSTR = Math.Round(BinaryResources.GetDouble(9) / xx.Walls(0).Stages(h).FS_STR_Wall, BinaryResources.GetInt(15))
 
         Next
 
@@ -493,7 +493,7 @@ Partial Public Class FRM_HelicalWizard
         xx.ResetLeftRightLimits()
 
         For h = 0 To NumStages
-            xx.Walls(0).S(h).GeneralInfo.UseTexasDOTcone = False
+            xx.Walls(0).Stages(h).GeneralInfo.UseTexasDOTcone = False
         Next
 
         If xx.SPTindex >= 0 Then
@@ -501,19 +501,19 @@ Partial Public Class FRM_HelicalWizard
                 For h = 0 To NumStages
                     Select Case CmbTxCone.SelectedIndex
                         Case -1
-                            xx.Walls(0).S(h).GeneralInfo.UseTexasDOTcone = False
+                            xx.Walls(0).Stages(h).GeneralInfo.UseTexasDOTcone = False
                         Case 0
-                            xx.Walls(0).S(h).GeneralInfo.UseTexasDOTcone = False
+                            xx.Walls(0).Stages(h).GeneralInfo.UseTexasDOTcone = False
                         Case 1
-                            xx.Walls(0).S(h).GeneralInfo.UseTexasDOTcone = True
-                            xx.Walls(0).S(h).GeneralInfo.TXdotMethod = 0
+                            xx.Walls(0).Stages(h).GeneralInfo.UseTexasDOTcone = True
+                            xx.Walls(0).Stages(h).GeneralInfo.TXdotMethod = 0
                         Case 2
-                            xx.Walls(0).S(h).GeneralInfo.UseTexasDOTcone = True
-                            xx.Walls(0).S(h).GeneralInfo.TXdotMethod = 1
+                            xx.Walls(0).Stages(h).GeneralInfo.UseTexasDOTcone = True
+                            xx.Walls(0).Stages(h).GeneralInfo.TXdotMethod = 1
                         Case 3
-                            xx.Walls(0).S(h).GeneralInfo.UseTexasDOTcone = True
-                            xx.Walls(0).S(h).GeneralInfo.SalmanUseRockQU = False
-                            xx.Walls(0).S(h).GeneralInfo.TXdotMethod = BinaryResources.GetInt(3)
+                            xx.Walls(0).Stages(h).GeneralInfo.UseTexasDOTcone = True
+                            xx.Walls(0).Stages(h).GeneralInfo.SalmanUseRockQU = False
+                            xx.Walls(0).Stages(h).GeneralInfo.TXdotMethod = BinaryResources.GetInt(3)
                     End Select
                 Next
             End If

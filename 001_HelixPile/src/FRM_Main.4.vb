@@ -118,7 +118,7 @@ Partial Public Class FRM_Main
         googl(0).StoneColumns.Clear()
         googl(0).SetNumberOfWalls(0)
 
-        SetUpDefaultStages(googl(0).Walls(0).S, googl(0).Nstages, googl(0))
+        SetUpDefaultStages(googl(0).Walls(0).Stages, googl(0).Nstages, googl(0))
 
         ResetWater(googl(0).Water, googl(0), Project3D.GeneralInfo)
 

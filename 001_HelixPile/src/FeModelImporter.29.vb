@@ -10,8 +10,8 @@ Partial Friend Class FeModelImporter
                             With Project.Piles(i).RES(S).RES(j)
                                 For k = 0 To .ElementLengths.Count - 1 Step +1
                                     .ElementLengths(k) = beam3D.beamNodes(k).zv
-                                    .Elevations(k) = beam3D.beamNodes(k).xv
-                                    Dim L = Math.Sqrt((.ElementLengths(k) - .ElementLengths(0)) ^ 2 + (.Elevations(k) - .Elevations(0)) ^ 2)
+                                    .EL(k) = beam3D.beamNodes(k).xv
+                                    Dim L = Math.Sqrt((.ElementLengths(k) - .ElementLengths(0)) ^ 2 + (.EL(k) - .EL(0)) ^ 2)
                                     .Pressure(k, nfi) = -beam3D.GetN(L - MeshTolerance) 'NLD
                                     .ShearI(k, nfi) = beam3D.GetQ2(L - MeshTolerance) 'NLD
                                     .ShearJ(k, nfi) = beam3D.GetQ2(L + MeshTolerance) 'NLD

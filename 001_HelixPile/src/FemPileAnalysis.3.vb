@@ -200,7 +200,7 @@ Partial Module FemPileAnalysis
 
                 ' The undrained setting is read for stage NA, so each stage can treat the same
                 ' soil differently.
-                Dim UndraAnalysis As Integer = geometry.Walls(BinaryResources.GetInt(1)).S(NA).UndrainedAnalysis
+                Dim UndraAnalysis As Integer = geometry.Walls(BinaryResources.GetInt(1)).Stages(NA).UndrainedAnalysis
                 UnitConversions.AdjustSoilForUndrainedState(UndraAnalysis, mySoil, mySoil)
 
                 'STAGE conditions

@@ -123,7 +123,7 @@ Partial Module FlowBoundaryHelpers
         Dim HeadLoss As Double
         Try
             'Define the velocity head in the pipe
-            Dim Vheadpipe As Double = DGS.Walls(BinaryResources.GetInt(1)).c.g * EI.Gap
+            Dim Vheadpipe As Double = DGS.Walls(BinaryResources.GetInt(1)).GroundWater.g * EI.Gap
             'Get the WSE of the left and right
             Dim WelL As Double
             Dim WelR As Double
@@ -216,13 +216,13 @@ Partial Module FlowBoundaryHelpers
         flql2 *= BinaryResources.GetDouble(804)
         flq3 *= BinaryResources.GetDouble(804)
         flql1 = Math.Max(flq1, BinaryResources.GetDouble(8)) + Math.Max(flq2, BinaryResources.GetDouble(8))
-        DGS.Walls(BinaryResources.GetInt(1)).S(t1).fl = flql1
+        DGS.Walls(BinaryResources.GetInt(1)).Stages(t1).fl = flql1
         'IF Right is Used then flows must be autonomous
         If DGS.UseRightWall Then
             roma = Math.Max(flql2, BinaryResources.GetDouble(8))
-            DGS.Walls(BinaryResources.GetInt(0)).S(t1).fl = roma
+            DGS.Walls(BinaryResources.GetInt(0)).Stages(t1).fl = roma
         Else
-            DGS.Walls(BinaryResources.GetInt(1)).S(t1).fl = Math.Max(flql1, Math.Abs(flq3))
+            DGS.Walls(BinaryResources.GetInt(1)).Stages(t1).fl = Math.Max(flql1, Math.Abs(flq3))
         End If
     End Sub
 End Module

@@ -156,46 +156,46 @@ Partial Module FlowBoundaryHelpers
         Dim iZero As Integer
         ' CInt rounds the product to a whole number (ties to even) before it scales every stress
         ' below.
-        Dim ABC As Integer = CInt(myOpenPit.Walls(0).c.g * myOpenPit.ProjectInfo.v)
+        Dim ABC As Integer = CInt(myOpenPit.Walls(0).GroundWater.g * myOpenPit.ProjectInfo.v)
 
 
-        X_Slab(0) = myOpenPit.Walls(0).S(SlabI).LeftSurface(myOpenPit.Walls(0).S(SlabI).LeftSurface.GetUpperBound(0)).X
-        X_Slab(1) = myOpenPit.Walls(0).S(SlabI).RightSurface(0).X
+        X_Slab(0) = myOpenPit.Walls(0).Stages(SlabI).LeftSurface(myOpenPit.Walls(0).Stages(SlabI).LeftSurface.GetUpperBound(0)).X
+        X_Slab(1) = myOpenPit.Walls(0).Stages(SlabI).RightSurface(0).X
 
 
         If myOpenPit.UseRightWall Then
-            X_Slab(2) = myOpenPit.Walls(1).S(SlabI).LeftSurface(myOpenPit.Walls(1).S(SlabI).LeftSurface.GetUpperBound(0)).X
-            X_Slab(3) = myOpenPit.Walls(1).S(SlabI).RightSurface(0).X
+            X_Slab(2) = myOpenPit.Walls(1).Stages(SlabI).LeftSurface(myOpenPit.Walls(1).Stages(SlabI).LeftSurface.GetUpperBound(0)).X
+            X_Slab(3) = myOpenPit.Walls(1).Stages(SlabI).RightSurface(0).X
         End If
 
-        EL_Slab(0) = myOpenPit.Walls(0).S(SlabI).LeftSurface(myOpenPit.Walls(0).S(SlabI).LeftSurface.GetUpperBound(0)).Y
-        EL_Slab(1) = myOpenPit.Walls(0).S(SlabI).RightSurface(0).Y
+        EL_Slab(0) = myOpenPit.Walls(0).Stages(SlabI).LeftSurface(myOpenPit.Walls(0).Stages(SlabI).LeftSurface.GetUpperBound(0)).Y
+        EL_Slab(1) = myOpenPit.Walls(0).Stages(SlabI).RightSurface(0).Y
 
 
         If myOpenPit.UseRightWall Then
-            EL_Slab(2) = myOpenPit.Walls(1).S(SlabI).LeftSurface(myOpenPit.Walls(1).S(SlabI).LeftSurface.GetUpperBound(0)).Y
-            EL_Slab(3) = myOpenPit.Walls(1).S(SlabI).RightSurface(0).Y
+            EL_Slab(2) = myOpenPit.Walls(1).Stages(SlabI).LeftSurface(myOpenPit.Walls(1).Stages(SlabI).LeftSurface.GetUpperBound(0)).Y
+            EL_Slab(3) = myOpenPit.Walls(1).Stages(SlabI).RightSurface(0).Y
             ' Without a right wall RtWlUBound stays 0, so the loop below fills only index 0.
             RtWlUBound = 3
         End If
 
 
-        If myOpenPit.Walls(0).S(SlabI).WaterData.f = False Then
-            EL_Slab_Bottom(0) = myOpenPit.Walls(0).S(SlabI).WaterData.Z
-            EL_Slab_Bottom(1) = myOpenPit.Walls(0).S(SlabI).WaterData.a
+        If myOpenPit.Walls(0).Stages(SlabI).WaterData.f = False Then
+            EL_Slab_Bottom(0) = myOpenPit.Walls(0).Stages(SlabI).WaterData.Z
+            EL_Slab_Bottom(1) = myOpenPit.Walls(0).Stages(SlabI).WaterData.a
             If myOpenPit.UseRightWall Then
-                EL_Slab_Bottom(2) = myOpenPit.Walls(1).S(SlabI).WaterData.Z
-                EL_Slab_Bottom(3) = myOpenPit.Walls(1).S(SlabI).WaterData.a
+                EL_Slab_Bottom(2) = myOpenPit.Walls(1).Stages(SlabI).WaterData.Z
+                EL_Slab_Bottom(3) = myOpenPit.Walls(1).Stages(SlabI).WaterData.a
             End If
 
         Else
 
 
-            X_Slab(0) = myOpenPit.Walls(0).S(SlabI).LeftSurface(myOpenPit.Walls(0).S(SlabI).LeftSurface.GetUpperBound(0)).X
-            X_Slab(1) = myOpenPit.Walls(0).S(SlabI).RightSurface(0).X
+            X_Slab(0) = myOpenPit.Walls(0).Stages(SlabI).LeftSurface(myOpenPit.Walls(0).Stages(SlabI).LeftSurface.GetUpperBound(0)).X
+            X_Slab(1) = myOpenPit.Walls(0).Stages(SlabI).RightSurface(0).X
             If myOpenPit.UseRightWall Then
-                X_Slab(2) = myOpenPit.Walls(1).S(SlabI).LeftSurface(myOpenPit.Walls(1).S(SlabI).LeftSurface.GetUpperBound(0)).X
-                X_Slab(3) = myOpenPit.Walls(1).S(SlabI).RightSurface(0).X
+                X_Slab(2) = myOpenPit.Walls(1).Stages(SlabI).LeftSurface(myOpenPit.Walls(1).Stages(SlabI).LeftSurface.GetUpperBound(0)).X
+                X_Slab(3) = myOpenPit.Walls(1).Stages(SlabI).RightSurface(0).X
             End If
 
 
@@ -203,13 +203,13 @@ Partial Module FlowBoundaryHelpers
             ' the points on wall 1.
             For iZero = 0 To RtWlUBound
 
-                EL_Slab_Bottom(iZero) = myOpenPit.Walls(0).S(SlabI).WaterData.e.Y_Surface(X_Slab(iZero))
+                EL_Slab_Bottom(iZero) = myOpenPit.Walls(0).Stages(SlabI).WaterData.e.Y_Surface(X_Slab(iZero))
 
             Next iZero
         End If
 
 
-        If myOpenPit.Walls(0).S(SlabI).fm Then
+        If myOpenPit.Walls(0).Stages(SlabI).fm Then
             SigmaV_Slab_Above(0) = SummaryTableBuilder.Slab_VerticalStressAtXZ(SlabI, X_Slab(0), EL_Slab(0), myOpenPit, SoilCodeDefaults.ProjectSections(0), myFEMMODEL.Slabs)
             Slab_QfieldSurcharges(0) = SoilSpringSetup.QfieldSuchargesAtX(SlabI, X_Slab(0), myOpenPit.Surcharges)
 
@@ -220,7 +220,7 @@ Partial Module FlowBoundaryHelpers
             Stresses(0) = Math.Max((SigmaV_Slab_Below(0) - EL_Slab(0)) * ABC, 0)
         End If
 
-        If myOpenPit.Walls(0).S(SlabI).fn = True Then
+        If myOpenPit.Walls(0).Stages(SlabI).fn = True Then
 
             SigmaV_Slab_Above(1) = SummaryTableBuilder.Slab_VerticalStressAtXZ(SlabI, X_Slab(1), EL_Slab(1), myOpenPit, SoilCodeDefaults.ProjectSections(0), myFEMMODEL.Slabs)
             Slab_QfieldSurcharges(1) = SoilSpringSetup.QfieldSuchargesAtX(SlabI, X_Slab(1), myOpenPit.Surcharges)
@@ -231,7 +231,7 @@ Partial Module FlowBoundaryHelpers
 
         If myOpenPit.UseRightWall Then
 
-            If myOpenPit.Walls(1).S(SlabI).fm Then
+            If myOpenPit.Walls(1).Stages(SlabI).fm Then
 
                 SigmaV_Slab_Above(2) = SummaryTableBuilder.Slab_VerticalStressAtXZ(SlabI, X_Slab(2), EL_Slab(2), myOpenPit, SoilCodeDefaults.ProjectSections(0), myFEMMODEL.Slabs)
                 Slab_QfieldSurcharges(2) = SoilSpringSetup.QfieldSuchargesAtX(SlabI, X_Slab(2), myOpenPit.Surcharges)
@@ -241,7 +241,7 @@ Partial Module FlowBoundaryHelpers
             End If
 
 
-            If myOpenPit.Walls(1).S(SlabI).fn = True Then
+            If myOpenPit.Walls(1).Stages(SlabI).fn = True Then
                 SigmaV_Slab_Above(3) = SummaryTableBuilder.Slab_VerticalStressAtXZ(SlabI, X_Slab(3), EL_Slab(3), myOpenPit, SoilCodeDefaults.ProjectSections(0), myFEMMODEL.Slabs)
                 Slab_QfieldSurcharges(3) = SoilSpringSetup.QfieldSuchargesAtX(SlabI, X_Slab(3), myOpenPit.Surcharges)
                 SigmaV_Slab_Below(3) = Math.Max(EL_Slab_Bottom(2), EL_Slab_Bottom(3))
@@ -310,7 +310,7 @@ Partial Module FlowBoundaryHelpers
 
         ' The result is 0 unless lining is used and the slab is an active plug treated as a plug
         ' at this stage.
-        If myPitModel.Walls(0).S(SlabI).WaterData.UseLining = False OrElse CurSlab.IsActive(SlabI) = False OrElse CurSlab.Type <> view_type.plug OrElse CurSlab.TreatSlabAsPlug(SlabI) = False Then
+        If myPitModel.Walls(0).Stages(SlabI).WaterData.UseLining = False OrElse CurSlab.IsActive(SlabI) = False OrElse CurSlab.Type <> view_type.plug OrElse CurSlab.TreatSlabAsPlug(SlabI) = False Then
             Return 0
         End If
         ' Bottom face of the slab: Elevation 10, H 0.6 and Geometry.x 1 give 9.7.
@@ -329,25 +329,25 @@ Partial Module FlowBoundaryHelpers
                 Case 0
                     Dim RetainingiSectionWallU As Integer
                     If AngleCOS > 0 Then
-                        If myPitModel.Walls(0).S(SlabI).fm = True Then
+                        If myPitModel.Walls(0).Stages(SlabI).fm = True Then
 
-                            Dim RtHeadWall As Double = Water_EL(SlabI, myPitModel.Walls(0).MyWall.X, myPitModel, RetainingiSectionWallU, myPitModel.Walls(0).S(SlabI))
-                            RetainingWallEL = myPitModel.Walls(0).S(SlabI).LeftSurface(myPitModel.Walls(0).S(SlabI).LeftSurface.GetUpperBound(0)).Y
+                            Dim RtHeadWall As Double = Water_EL(SlabI, myPitModel.Walls(0).MyWall.X, myPitModel, RetainingiSectionWallU, myPitModel.Walls(0).Stages(SlabI))
+                            RetainingWallEL = myPitModel.Walls(0).Stages(SlabI).LeftSurface(myPitModel.Walls(0).Stages(SlabI).LeftSurface.GetUpperBound(0)).Y
                             ' Uplift is read only when the face elevation lies between the slab
                             ' bottom and the slab elevation; otherwise the result stays 0.
                             If ElFindingPlug <= RetainingWallEL And CurSlab.Elevation >= RetainingWallEL Then
-                                RetainingiSectionWallU = WallDesign.Find_iAtEL(myPitModel.Walls(0).b, ElFindingPlug)
-                                U_Below_Slab_Plug = myPitModel.Walls(0).b.o(RetainingiSectionWallU, SlabI)
+                                RetainingiSectionWallU = WallDesign.Find_iAtEL(myPitModel.Walls(0).Settings, ElFindingPlug)
+                                U_Below_Slab_Plug = myPitModel.Walls(0).Settings.o(RetainingiSectionWallU, SlabI)
                             End If
 
                         End If
-                    ElseIf myPitModel.Walls(0).S(SlabI).fn = True Then
+                    ElseIf myPitModel.Walls(0).Stages(SlabI).fn = True Then
 
-                        Dim RtHeadWall As Double = Water_EL(SlabI, myPitModel.Walls(0).S(SlabI).RightSurface(0).X, myPitModel, RetainingiSectionWallU, myPitModel.Walls(0).S(SlabI))
-                        RetainingWallEL = myPitModel.Walls(0).S(SlabI).RightSurface(0).Y
+                        Dim RtHeadWall As Double = Water_EL(SlabI, myPitModel.Walls(0).Stages(SlabI).RightSurface(0).X, myPitModel, RetainingiSectionWallU, myPitModel.Walls(0).Stages(SlabI))
+                        RetainingWallEL = myPitModel.Walls(0).Stages(SlabI).RightSurface(0).Y
                         If ElFindingPlug <= RetainingWallEL And CurSlab.Elevation >= RetainingWallEL Then
-                            RetainingiSectionWallU = WallDesign.Find_iAtEL(myPitModel.Walls(0).b, ElFindingPlug)
-                            U_Below_Slab_Plug = myPitModel.Walls(0).b.p(RetainingiSectionWallU, SlabI)
+                            RetainingiSectionWallU = WallDesign.Find_iAtEL(myPitModel.Walls(0).Settings, ElFindingPlug)
+                            U_Below_Slab_Plug = myPitModel.Walls(0).Settings.p(RetainingiSectionWallU, SlabI)
                         End If
 
                     End If
@@ -355,43 +355,43 @@ Partial Module FlowBoundaryHelpers
                 Case 1
                     If AngleCOS > 0 Then
 
-                        If myPitModel.Walls(1).S(SlabI).fm = True Then
-                            Dim LtHeadWall As Double = Water_EL(SlabI, myPitModel.Walls(1).MyWall.X, myPitModel, RetainingWallEnd, myPitModel.Walls(0).S(SlabI))
-                            RetainingWallEL = myPitModel.Walls(1).S(SlabI).LeftSurface(myPitModel.Walls(1).S(SlabI).LeftSurface.GetUpperBound(0)).Y
+                        If myPitModel.Walls(1).Stages(SlabI).fm = True Then
+                            Dim LtHeadWall As Double = Water_EL(SlabI, myPitModel.Walls(1).MyWall.X, myPitModel, RetainingWallEnd, myPitModel.Walls(0).Stages(SlabI))
+                            RetainingWallEL = myPitModel.Walls(1).Stages(SlabI).LeftSurface(myPitModel.Walls(1).Stages(SlabI).LeftSurface.GetUpperBound(0)).Y
 
                             If ElFindingPlug <= RetainingWallEL And CurSlab.Elevation >= RetainingWallEL Then
 
-                                RetainingWallEnd = WallDesign.Find_iAtEL(myPitModel.Walls(1).b, ElFindingPlug)
+                                RetainingWallEnd = WallDesign.Find_iAtEL(myPitModel.Walls(1).Settings, ElFindingPlug)
 
-                                U_Below_Slab_Plug = myPitModel.Walls(1).b.o(RetainingWallEnd, SlabI)
+                                U_Below_Slab_Plug = myPitModel.Walls(1).Settings.o(RetainingWallEnd, SlabI)
                             End If
                         End If
 
-                    ElseIf myPitModel.Walls(1).S(SlabI).fn = True Then
-                        Dim LtHeadWall As Double = Water_EL(SlabI, myPitModel.Walls(1).S(SlabI).RightSurface(0).X, myPitModel, RetainingWallEnd, myPitModel.Walls(0).S(SlabI))
-                        RetainingWallEL = myPitModel.Walls(1).S(SlabI).RightSurface(0).Y
+                    ElseIf myPitModel.Walls(1).Stages(SlabI).fn = True Then
+                        Dim LtHeadWall As Double = Water_EL(SlabI, myPitModel.Walls(1).Stages(SlabI).RightSurface(0).X, myPitModel, RetainingWallEnd, myPitModel.Walls(0).Stages(SlabI))
+                        RetainingWallEL = myPitModel.Walls(1).Stages(SlabI).RightSurface(0).Y
                         If ElFindingPlug <= RetainingWallEL And CurSlab.Elevation >= RetainingWallEL Then
-                            RetainingWallEnd = WallDesign.Find_iAtEL(myPitModel.Walls(1).b, ElFindingPlug)
-                            U_Below_Slab_Plug = myPitModel.Walls(1).b.p(RetainingWallEnd, SlabI)
+                            RetainingWallEnd = WallDesign.Find_iAtEL(myPitModel.Walls(1).Settings, ElFindingPlug)
+                            U_Below_Slab_Plug = myPitModel.Walls(1).Settings.p(RetainingWallEnd, SlabI)
                         End If
                     End If
             End Select
-        ElseIf myPitModel.Walls(0).S(SlabI).fn = True Then
+        ElseIf myPitModel.Walls(0).Stages(SlabI).fn = True Then
             Dim RtWallIndex As Integer
-            Dim RtHeadWall As Double = Water_EL(SlabI, myPitModel.Walls(0).S(SlabI).RightSurface(0).X, myPitModel, RtWallIndex, myPitModel.Walls(0).S(SlabI))
-            Dim RetainingWallEL As Double = myPitModel.Walls(0).S(SlabI).RightSurface(0).Y
+            Dim RtHeadWall As Double = Water_EL(SlabI, myPitModel.Walls(0).Stages(SlabI).RightSurface(0).X, myPitModel, RtWallIndex, myPitModel.Walls(0).Stages(SlabI))
+            Dim RetainingWallEL As Double = myPitModel.Walls(0).Stages(SlabI).RightSurface(0).Y
             Dim U_Below_Slab_Plug_Rt As Double
             Dim U_Below_Slab_Plug_Lt As Double
             Dim LtWallIndex As Integer
             If ElFindingPlug <= RetainingWallEL And CurSlab.Elevation >= RetainingWallEL Then
-                RtWallIndex = WallDesign.Find_iAtEL(myPitModel.Walls(0).b, ElFindingPlug)
-                U_Below_Slab_Plug_Rt = myPitModel.Walls(0).b.p(RtWallIndex, SlabI)
+                RtWallIndex = WallDesign.Find_iAtEL(myPitModel.Walls(0).Settings, ElFindingPlug)
+                U_Below_Slab_Plug_Rt = myPitModel.Walls(0).Settings.p(RtWallIndex, SlabI)
             End If
-            Dim LtHeadWall As Double = Water_EL(SlabI, myPitModel.Walls(1).MyWall.X, myPitModel, RtWallIndex, myPitModel.Walls(0).S(SlabI))
-            RetainingWallEL = myPitModel.Walls(1).S(SlabI).LeftSurface(myPitModel.Walls(1).S(SlabI).LeftSurface.GetUpperBound(0)).Y
+            Dim LtHeadWall As Double = Water_EL(SlabI, myPitModel.Walls(1).MyWall.X, myPitModel, RtWallIndex, myPitModel.Walls(0).Stages(SlabI))
+            RetainingWallEL = myPitModel.Walls(1).Stages(SlabI).LeftSurface(myPitModel.Walls(1).Stages(SlabI).LeftSurface.GetUpperBound(0)).Y
             If ElFindingPlug <= RetainingWallEL And CurSlab.Elevation >= RetainingWallEL Then
-                LtWallIndex = WallDesign.Find_iAtEL(myPitModel.Walls(1).b, ElFindingPlug)
-                U_Below_Slab_Plug_Lt = myPitModel.Walls(1).b.o(LtWallIndex, SlabI)
+                LtWallIndex = WallDesign.Find_iAtEL(myPitModel.Walls(1).Settings, ElFindingPlug)
+                U_Below_Slab_Plug_Lt = myPitModel.Walls(1).Settings.o(LtWallIndex, SlabI)
             End If
             ' Both faces are averaged even when one elevation test failed and left its term at 0,
             ' so 40 and 0 give 20.
@@ -543,7 +543,7 @@ Partial Module FlowBoundaryHelpers
         Next
 
         For i = 0 To number
-            FlowQuantiy(i) = SVE_FlowNetXYZ(SoilI, myPitModel.Walls(0).S(SoilI).ReferenceFactors, X1, ZMINUSDZ(i))
+            FlowQuantiy(i) = SVE_FlowNetXYZ(SoilI, myPitModel.Walls(0).Stages(SoilI).ReferenceFactors, X1, ZMINUSDZ(i))
 
         Next
 
@@ -639,7 +639,7 @@ Partial Module FlowBoundaryHelpers
 
             Set_FullFlowNodes(SoilI, ucOptions, CurSoil.ReferenceFactors, DeepInput, FirstNode, LeftP, RightP, LeftC, CurSoil.fb)
 
-            Set_DefaultFlowBoundaries(SoilI, ucOptions, CurSoil, CurSoil.ReferenceFactors, DeepInput, LeftP, RightP, LeftC, CurSoil.fb, RecurseLater.Walls(RightWall).c)
+            Set_DefaultFlowBoundaries(SoilI, ucOptions, CurSoil, CurSoil.ReferenceFactors, DeepInput, LeftP, RightP, LeftC, CurSoil.fb, RecurseLater.Walls(RightWall).GroundWater)
 
             'Our Starting Point is Top Right
             CurSoil.ReferenceFactors(RightP, FirstNode(RightP)).IsTop = True
@@ -657,10 +657,10 @@ Partial Module FlowBoundaryHelpers
 
             CurSoil.ck = True
 
-            PlaceU_FiniteDifferenceFlow(CurSoil.ReferenceFactors, Stage, RecurseLater.ProjectInfo, RecurseLater.Walls(RightWall).c)
+            PlaceU_FiniteDifferenceFlow(CurSoil.ReferenceFactors, Stage, RecurseLater.ProjectInfo, RecurseLater.Walls(RightWall).GroundWater)
 
             If UseFEM = True Then
-                U_Wall_FlowNet(SoilI, CurSoil.ReferenceFactors, DeepInput, ucOptions, Stage, RecurseLater, RightWall, RibPoint, RecurseLater.Walls(RightWall).c, myFEMModel2)
+                U_Wall_FlowNet(SoilI, CurSoil.ReferenceFactors, DeepInput, ucOptions, Stage, RecurseLater, RightWall, RibPoint, RecurseLater.Walls(RightWall).GroundWater, myFEMModel2)
             End If
 
             CalculateWaterFlows(SoilI, CurSoil.ReferenceFactors, DeepInput, FirstNode, LeftP, RightP, LeftC, , , , RecurseLater)

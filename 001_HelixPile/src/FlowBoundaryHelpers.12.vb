@@ -38,11 +38,11 @@ Partial Module FlowBoundaryHelpers
         Dim Zwall_b As Double
 
         If WallSide = 0 Then
-            Zwall_t = Section.Walls(BinaryResources.GetInt(1)).S(iP_zone).WallTopActive
-            Zwall_b = Section.Walls(BinaryResources.GetInt(1)).S(iP_zone).WallBottomActive
+            Zwall_t = Section.Walls(BinaryResources.GetInt(1)).Stages(iP_zone).WallTopActive
+            Zwall_b = Section.Walls(BinaryResources.GetInt(1)).Stages(iP_zone).WallBottomActive
         ElseIf WallSide = BinaryResources.GetInt(0) Then
-            Zwall_t = Section.Walls(BinaryResources.GetInt(0)).S(iP_zone).WallTopActive
-            Zwall_b = Section.Walls(BinaryResources.GetInt(0)).S(iP_zone).WallBottomActive
+            Zwall_t = Section.Walls(BinaryResources.GetInt(0)).Stages(iP_zone).WallTopActive
+            Zwall_b = Section.Walls(BinaryResources.GetInt(0)).Stages(iP_zone).WallBottomActive
         End If
 
         Dim Wall_L As Double = Zwall_t - Zwall_b
@@ -273,10 +273,10 @@ Partial Module FlowBoundaryHelpers
 
             'GET ALL NEIBOUR BORINGS DEPTHS AND ORDER FROM UP TO DOWN
             For In1 As Int32 = BinaryResources.GetInt(1) To Section.GetNumberOfWalls()
-                DLDL.Add(Section.Walls(In1).S(iP_zone).WaterData.SurfaceLevel - ResolutionY)
+                DLDL.Add(Section.Walls(In1).Stages(iP_zone).WaterData.SurfaceLevel - ResolutionY)
             Next
 
-            DLDL.Add(Section.Walls(Section.GetNumberOfWalls()).S(iP_zone).WaterData.AlternateLevel - ResolutionY)
+            DLDL.Add(Section.Walls(Section.GetNumberOfWalls()).Stages(iP_zone).WaterData.AlternateLevel - ResolutionY)
 
             'FIRST ROUND VALUES
             For In2 As Int32 = BinaryResources.GetInt(1) To DLDL.Count - BinaryResources.GetInt(0)

@@ -68,11 +68,11 @@ Partial Module FlowBoundaryHelpers
         ' For any other NVertGW, ActiveWallTop and ActiveWallBottom keep their Double default of
         ' 0.
         If NVertGW = 0 Then
-            ActiveWallTop = slabs.Walls(BinaryResources.GetInt(1)).S(WallIndex).WallTopActive
-            ActiveWallBottom = slabs.Walls(BinaryResources.GetInt(1)).S(WallIndex).WallBottomActive
+            ActiveWallTop = slabs.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WallTopActive
+            ActiveWallBottom = slabs.Walls(BinaryResources.GetInt(1)).Stages(WallIndex).WallBottomActive
         ElseIf NVertGW = BinaryResources.GetInt(0) Then
-            ActiveWallTop = slabs.Walls(BinaryResources.GetInt(0)).S(WallIndex).WallTopActive
-            ActiveWallBottom = slabs.Walls(BinaryResources.GetInt(0)).S(WallIndex).WallBottomActive
+            ActiveWallTop = slabs.Walls(BinaryResources.GetInt(0)).Stages(WallIndex).WallTopActive
+            ActiveWallBottom = slabs.Walls(BinaryResources.GetInt(0)).Stages(WallIndex).WallBottomActive
         End If
         Wall_LenghtActivePart = ActiveWallTop - ActiveWallBottom
 

@@ -85,15 +85,15 @@ Partial Module FlowBoundaryHelpers
         NumberofEndNodesasX = NumberofSections_L1 + 1 + NumberofSections_L3 + NumberofSections_L4 + 1
 
         ' Calculate Z difference
-        Y1 = Section.Walls(0).S(StageIndex).WallBottomActive
-        Y2 = Section.Walls(1).S(StageIndex).WallBottomActive
+        Y1 = Section.Walls(0).Stages(StageIndex).WallBottomActive
+        Y2 = Section.Walls(1).Stages(StageIndex).WallBottomActive
 
         ' Unless fb is set for the stage, the lower reference level is the wall toe, Top - L.
-        If Not Section.Walls(0).S(StageIndex).fb Then
+        If Not Section.Walls(0).Stages(StageIndex).fb Then
             Y1 = Section.Walls(0).MyWall.Top - Section.Walls(0).MyWall.L
         End If
 
-        If Not Section.Walls(1).S(StageIndex).fb Then
+        If Not Section.Walls(1).Stages(StageIndex).fb Then
             Y2 = Section.Walls(1).MyWall.Top - Section.Walls(1).MyWall.L
         End If
 

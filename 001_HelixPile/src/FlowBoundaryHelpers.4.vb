@@ -240,7 +240,7 @@ Partial Module FlowBoundaryHelpers
                         SoilModel.SoilZone.AdjustBoringForZones(fA2P_Y1, BelowDL, D6.RES.x, SurfaceConditions, Modifier.SoilZones)
                         SoilModel.SoilZone.AdjustBoringForZones(fA2P_Y2, BelowDL, uc_s.RightSurface(BinaryResources.GetInt(1)).X, SurfaceConditions, Modifier.SoilZones)
                     End If
-                    Water_SimpleFlow(BelowDL, D6, uc_s, d2, fA2P_Y1, SurfaceConditions, Modifier.ProjectInfo, Modifier.Walls(BinaryResources.GetInt(1)).c, Deep4, fA2P_Y2)
+                    Water_SimpleFlow(BelowDL, D6, uc_s, d2, fA2P_Y1, SurfaceConditions, Modifier.ProjectInfo, Modifier.Walls(BinaryResources.GetInt(1)).GroundWater, Deep4, fA2P_Y2)
                 Else
                     tempBoring.CopyTo(fA2P_Y1_TEMP, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)))
                     tempBoring.CopyTo(fA2P_Y2, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)))
@@ -248,7 +248,7 @@ Partial Module FlowBoundaryHelpers
                         SoilModel.SoilZone.AdjustBoringForZones(fA2P_Y1_TEMP, BelowDL, D6.RES.x, SurfaceConditions, Modifier.SoilZones)
                         SoilModel.SoilZone.AdjustBoringForZones(fA2P_Y2, BelowDL, uc_s.RightSurface(BinaryResources.GetInt(1)).X, SurfaceConditions, Modifier.SoilZones)
                     End If
-                    Water_SimpleFlow(BelowDL, D6, uc_s, d2, fA2P_Y1_TEMP, SurfaceConditions, Modifier.ProjectInfo, Modifier.Walls(BinaryResources.GetInt(1)).c, Deep4, fA2P_Y2)
+                    Water_SimpleFlow(BelowDL, D6, uc_s, d2, fA2P_Y1_TEMP, SurfaceConditions, Modifier.ProjectInfo, Modifier.Walls(BinaryResources.GetInt(1)).GroundWater, Deep4, fA2P_Y2)
                 End If
             Case 2
                 Deep4?.WriteMSG("Determining water pressures from Finite Difference Flow Analysis at each wall interval")

@@ -417,26 +417,26 @@ Partial Module FlowBoundaryHelpers
 
         iWall = BinaryResources.GetInt(1)
 
-        Dim mode As Integer = section.Walls(BinaryResources.GetInt(1)).S(stage).WaterData.Mode
+        Dim mode As Integer = section.Walls(BinaryResources.GetInt(1)).Stages(stage).WaterData.Mode
 
         BinaryResources.GetInt(18)
 
-        If section.Walls(BinaryResources.GetInt(1)).S(stage).WaterData.HasSurfaceCurve = False Then
+        If section.Walls(BinaryResources.GetInt(1)).Stages(stage).WaterData.HasSurfaceCurve = False Then
             Dim nWalls As Integer = section.GetNumberOfWalls()
 
             For w As Integer = BinaryResources.GetInt(1) To nWalls Step BinaryResources.GetInt(0)
                 If x <= section.Walls(w).MyWall.X Then
-                    elev = section.Walls(BinaryResources.GetInt(1)).S(stage).WaterData.SurfaceLevel
+                    elev = section.Walls(BinaryResources.GetInt(1)).Stages(stage).WaterData.SurfaceLevel
                     iWall = w
                     Return elev
                 ElseIf w < nWalls Then
                     If x <= section.Walls(w + BinaryResources.GetInt(0)).MyWall.X Then
-                        elev = section.Walls(w).S(stage).WaterData.AlternateLevel
+                        elev = section.Walls(w).Stages(stage).WaterData.AlternateLevel
                         iWall = w
                         Return elev
                     End If
                 ElseIf x > section.Walls(w).MyWall.X Then
-                    elev = section.Walls(w).S(stage).WaterData.AlternateLevel
+                    elev = section.Walls(w).Stages(stage).WaterData.AlternateLevel
                     iWall = w
                     Return elev
                 End If
@@ -444,7 +444,7 @@ Partial Module FlowBoundaryHelpers
 
         Else
             Try
-                elev = section.Walls(BinaryResources.GetInt(1)).S(stage).WaterData.SurfaceCurve.Y_Surface(x)
+                elev = section.Walls(BinaryResources.GetInt(1)).Stages(stage).WaterData.SurfaceCurve.Y_Surface(x)
             Catch ex As Exception
             End Try
         End If

@@ -32,8 +32,8 @@ Partial Module FlowBoundaryHelpers
             End If
 
             Stage1.ck = True
-            PlaceU_FiniteDifferenceFlow(Stage1.ReferenceFactors, StgCount, SoilOptions.ProjectInfo, SoilOptions.Walls(0).c)
-            If InsertUinGrids Then U_Wall_FlowNet_RT(CC, Stage, St, Stage1, Results, StgCount, SoilOptions.ProjectInfo, SoilOptions.Walls(0).c, FOSAU_GW, SoilSet)
+            PlaceU_FiniteDifferenceFlow(Stage1.ReferenceFactors, StgCount, SoilOptions.ProjectInfo, SoilOptions.Walls(0).GroundWater)
+            If InsertUinGrids Then U_Wall_FlowNet_RT(CC, Stage, St, Stage1, Results, StgCount, SoilOptions.ProjectInfo, SoilOptions.Walls(0).GroundWater, FOSAU_GW, SoilSet)
         Catch ex As Exception
             MsgBox(ex.ToString)
             Stage1.ck = False

@@ -90,7 +90,7 @@ Partial Module FlowBoundaryHelpers
         'The designated stages elevations is set at given value
         Dim n As Integer
         For n = StartStage To EndingStage
-            Call Set_GroundWaterEL(ThisObjects.Walls(SectionIndex).S(n).WaterData, n, ThisObjects.Walls(SectionIndex).S(n), WaterPressures)
+            Call Set_GroundWaterEL(ThisObjects.Walls(SectionIndex).Stages(n).WaterData, n, ThisObjects.Walls(SectionIndex).Stages(n), WaterPressures)
         Next
     End Sub
     Public Sub Set_GroundWaterEL(ByRef WaterConditions As AnalysisOptions, ByRef StageNumber As Integer, ByRef Section As StageListHelpers.StageSettings, ByRef WaterPressures As FlowSettings)

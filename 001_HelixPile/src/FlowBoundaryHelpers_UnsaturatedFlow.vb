@@ -326,7 +326,7 @@ Partial Module FlowBoundaryHelpers
             ' ck is set before the placement and wall steps. An exception in any step, earlier or
             ' later, leaves it False.
             leftStage.ck = True
-            PlaceU_FiniteDifferenceFlow(leftStage.ReferenceFactors, flowIndex, section.ProjectInfo, section.Walls(1).c)
+            PlaceU_FiniteDifferenceFlow(leftStage.ReferenceFactors, flowIndex, section.ProjectInfo, section.Walls(1).GroundWater)
             ' When calculateWall is False the wall pressures are skipped, but the flows are still
             ' calculated.
             If calculateWall Then

@@ -125,7 +125,7 @@ Partial Module FootingModule
                     y1 = ARRAYy(li) + ij / D1 * (ARRAYy(li + 1) - ARRAYy(li))
 
                     Dim TFR As New WallAnalysis.WallSolver
-                    TFR.RES.S = 1
+                    TFR.RES.Spacing = 1
                     TFR.RES.x = x1
                     TFR.RES.y = y1
                     TFR.RES.Top = TOP

@@ -287,7 +287,7 @@ Partial Module FootingModule
         Dim NewPos As Double
 
         If AML Is Nothing Then
-            NewPos = f.GetProjectedXCoordinateToDSlocalXaxis(pe.Walls(0).b)
+            NewPos = f.GetProjectedXCoordinateToDSlocalXaxis(pe.Walls(0).Settings)
         Else
             NewPos = f.GetProjectedXCoordinateToDSlocalXaxis(AML)
         End If

@@ -460,9 +460,9 @@ Partial Module HeelBlockModule
                 Dim SoilCodeKp As Double
                 SoilCodeKa = 1
                 SoilCodeKp = 1
-                SoilCodeKp = Math.Max(section.Walls(0).S(stage).jc, 1)
+                SoilCodeKp = Math.Max(section.Walls(0).Stages(stage).jc, 1)
 
-                If section.Walls(0).S(stage).SoilCode_Use Or section.Walls(0).S(0).UseMultipleCodes Then
+                If section.Walls(0).Stages(stage).SoilCode_Use Or section.Walls(0).Stages(0).UseMultipleCodes Then
                     SoilCodeKa = code.Cases(0).F_DriveEarth
                     SoilCodeKp = code.Cases(0).F_RES
 
@@ -655,7 +655,7 @@ Partial Module HeelBlockModule
         Private Sub RTlineSetVerticalStresses(ByRef line As SectionGeometry.RtLine, ByRef section As SummaryTableBuilder.DesignSection, ByRef column As Integer, ByRef stage As Integer, ByRef boring As BoringHelpers.Boring, ByRef soils As List(Of EarthPressure.SoilLayer2), ByRef fitted As Boolean, ByRef code As SoilCodeDefaults.SoilCodeSet, ByRef project As CountryLookup.ProjectModel)
             If line.yp Is Nothing Then Exit Sub
             Dim d2 As Integer
-            Dim d1 As Double = FlowBoundaryHelpers.Water_EL(stage, line.xp(0), section, d2, section.Walls(0).S(stage))
+            Dim d1 As Double = FlowBoundaryHelpers.Water_EL(stage, line.xp(0), section, d2, section.Walls(0).Stages(stage))
             For p As Integer = 0 To line.yp.GetUpperBound(0)
                 line.svt(p, column) = SurfaceCalculations.SVE(project.Slabs, stage, line.xp(p), line.yp(p), d1, 0, boring, False, section.ProjectInfo.UnitSystem, soils, section, False, fitted, code, False, project)
                 line.up(p, column) = FlowBoundaryHelpers.Water_UatXYZ(stage, section, line.xp(p), line.yp(p), 0, section.ProjectInfo)
@@ -711,8 +711,8 @@ Partial Module HeelBlockModule
             Dim HwaterElFieldAtIntrados As Double
             Dim Res As Double
 
-            HwaterElSupport = FlowBoundaryHelpers.Water_EL(stage, Points(2).X, section, 0, section.Walls(0).S(stage))
-            HwaterElFieldAtIntrados = FlowBoundaryHelpers.Water_EL(stage, Points(3).X, section, 0, section.Walls(0).S(stage))
+            HwaterElSupport = FlowBoundaryHelpers.Water_EL(stage, Points(2).X, section, 0, section.Walls(0).Stages(stage))
+            HwaterElFieldAtIntrados = FlowBoundaryHelpers.Water_EL(stage, Points(3).X, section, 0, section.Walls(0).Stages(stage))
             Dim Hwater As Double
             Hwater = Math.Max(HwaterElSupport, HwaterElFieldAtIntrados)
             If Hwater >= Elevation - Height And Hwater < Elevation Then
@@ -720,7 +720,7 @@ Partial Module HeelBlockModule
             ElseIf Hwater >= Elevation Then
                 Res = 0.5 * Height * (Bbot + Btop)
             End If
-            CalculateBottomWaterForce = Res * section.Walls(0).c.g * section.ProjectInfo.v
+            CalculateBottomWaterForce = Res * section.Walls(0).GroundWater.g * section.ProjectInfo.v
             If IsContinuous = False Then CalculateBottomWaterForce *= Width
         End Function
         Public Sub ConnectRakerSupportToHeelBlock(ByRef support As SoilReinforcement.Support, ByRef info As ProjectInfoHelper.ProjectInfo2)
@@ -786,8 +786,8 @@ Partial Module HeelBlockModule
 
             Dim Fa As Double
             Fa = 1
-            Fa = section.Walls(0).S(stage).jc
-            If section.Walls(0).S(stage).SoilCode_Use Or section.Walls(0).S(0).UseMultipleCodes Then
+            Fa = section.Walls(0).Stages(stage).jc
+            If section.Walls(0).Stages(stage).SoilCode_Use Or section.Walls(0).Stages(0).UseMultipleCodes Then
                 Fa = code.Cases(0).F_RES
             End If
 
@@ -874,7 +874,7 @@ Partial Module HeelBlockModule
             If IsContinuous = False Then Mean = Spacing
             For j As Integer = 0 To Stages
                 i = j + 1
-                table(0, i) = section.Walls(0).S(j).Name
+                table(0, i) = section.Walls(0).Stages(j).Name
                 If IsActive(j) Then
                     table(1, i) = Math.Round(StageResults(j).DemandRatio, 3)
                     table(2, i) = Math.Round(Math.Abs(StageResults(j).LoadX) / Mean, info.Style)
@@ -927,7 +927,7 @@ Partial Module HeelBlockModule
                 i = j + 1
                 StgIdx = blocks(j).ReturnCriticalStageNumber
                 table(0, i) = blocks(j).Name
-                table(1, i) = section.Walls(0).S(StgIdx).Name
+                table(1, i) = section.Walls(0).Stages(StgIdx).Name
 
                 If blocks(j).IsActive(StgIdx) Then
                     table(2, i) = Math.Round(blocks(j).StageResults(StgIdx).DemandRatio, 3)
@@ -987,7 +987,7 @@ Partial Module HeelBlockModule
             If IsContinuous = False Then Mean = Spacing
             For j As Integer = 0 To Stages
                 i = j + 1
-                table(0, i) = section.Walls(0).S(j).Name
+                table(0, i) = section.Walls(0).Stages(j).Name
                 If IsActive(j) Then
                     table(1, i) = StageResults(j).DemandRatio
                     table(2, i) = StageResults(j).LoadX

@@ -42,9 +42,9 @@ Partial Public Class WallElement
         Dim distBelow As Double
         Find_iAtEL = -1
         For i As Integer = 0 To Wall.NodeCount() - 1
-            If elevation <= Wall.RES.Elevations(i) = True And elevation >= Wall.RES.Elevations(i + 1) = True Then
-                distAbove = Wall.RES.Elevations(i) - elevation
-                distBelow = elevation - Wall.RES.Elevations(i + 1)
+            If elevation <= Wall.RES.EL(i) = True And elevation >= Wall.RES.EL(i + 1) = True Then
+                distAbove = Wall.RES.EL(i) - elevation
+                distBelow = elevation - Wall.RES.EL(i + 1)
                 If distAbove <= distBelow Then
                     Find_iAtEL = i
                     Exit For

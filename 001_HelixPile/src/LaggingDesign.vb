@@ -91,7 +91,7 @@ If a(b).Walls(c).MyWall.WallType() = 0 AndAlso Not (a(b).GetWallSection(c, f).Se
             If a(jj).MyWallIndex(ii) = a(b).MyWallIndex(c) Then
                 h.Add(jj)
                 g.Add(ii)
-                Dim maxP As Double = GeometryHelpers.Array_FindMax(a(jj).Walls(ii).b.RES.cp)
+                Dim maxP As Double = GeometryHelpers.Array_FindMax(a(jj).Walls(ii).Settings.RES.cp)
                 If maxP > k Then
                     i = jj
                     j = ii
@@ -102,9 +102,9 @@ If a(b).Walls(c).MyWall.WallType() = 0 AndAlso Not (a(b).GetWallSection(c, f).Se
     Next
     If i >= 0 And j >= 0 Then
         If a(i).GetWallSection(j, f).SectionType = 1 Then
-            f.bo(CInt(a(i).GetWallSection(j, f).LagIndex_Timber)).OptimizeThickness(CType(a(i).GetWallSection(j, f), WallDesign.Wall), f.GeneralInfo, d, a(i).Walls(j).b, f.StructuralMaterials, f.bo)
+            f.bo(CInt(a(i).GetWallSection(j, f).LagIndex_Timber)).OptimizeThickness(CType(a(i).GetWallSection(j, f), WallDesign.Wall), f.GeneralInfo, d, a(i).Walls(j).Settings, f.StructuralMaterials, f.bo)
         ElseIf a(i).GetWallSection(j, f).SectionType = 2 Then
-            OptimizeSteelPlateLaggingThickness(e(a(i).MyWallIndex(j)), f.GeneralInfo, d, a(i).Walls(j).b)
+            OptimizeSteelPlateLaggingThickness(e(a(i).MyWallIndex(j)), f.GeneralInfo, d, a(i).Walls(j).Settings)
         End If
     End If
 End If
@@ -121,7 +121,7 @@ If a.Walls(b).MyWall.WallType() = 0 AndAlso Not (a.GetWallSection(b, e).SectionT
     For ii As Integer = 0 To a.GetNumberOfWalls()
         If a.MyWallIndex(ii) = a.MyWallIndex(b) Then
             g.Add(ii)
-            Dim maxP As Double = GeometryHelpers.Array_FindMax(a.Walls(ii).b.RES.cp)
+            Dim maxP As Double = GeometryHelpers.Array_FindMax(a.Walls(ii).Settings.RES.cp)
             If maxP > k Then
                 j = ii
                 k = maxP
@@ -132,15 +132,15 @@ If a.Walls(b).MyWall.WallType() = 0 AndAlso Not (a.GetWallSection(b, e).SectionT
         Dim SectionKind As Object = a.GetWallSection(j, e).SectionType
         If SectionKind = 1 Then
             If Not f Then
-                e.bo(d.LagIndex_Timber).OptimizeThickness(CType(a.GetWallSection(j, e), WallDesign.Wall), e.GeneralInfo, c, a.Walls(j).b, e.StructuralMaterials, e.bo)
+                e.bo(d.LagIndex_Timber).OptimizeThickness(CType(a.GetWallSection(j, e), WallDesign.Wall), e.GeneralInfo, c, a.Walls(j).Settings, e.StructuralMaterials, e.bo)
             Else
                 Dim Timber As TimberLagging = New TimberLagging("", 1, 0)
                 Timber = e.bo(d.LagIndex_Timber).Clone()
-                Timber.OptimizeThickness(e.GeneralInfo, c, a.Walls(j).b, e.StructuralMaterials)
+                Timber.OptimizeThickness(e.GeneralInfo, c, a.Walls(j).Settings, e.StructuralMaterials)
                 d.EccentricityOffset = Timber.Thickness
             End If
         ElseIf SectionKind = 2 Then
-            OptimizeSteelPlateLaggingThickness(d, e.GeneralInfo, c, a.Walls(j).b)
+            OptimizeSteelPlateLaggingThickness(d, e.GeneralInfo, c, a.Walls(j).Settings)
         End If
     End If
 End If

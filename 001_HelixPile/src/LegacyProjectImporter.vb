@@ -29,7 +29,7 @@ Module LegacyProjectImporter
                 '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
                 Dim surfaceSection = New DeepExLink.SurfaceSectionDx.SurfaceSectionItemDx() With {
                 .CapStart = CBool(BinaryResources.GetInt(0)), .CapEnd = CBool(BinaryResources.GetInt(1)), .Positioning = BinaryResources.GetInt(1), .SurfaceCategory = BinaryResources.GetInt(1)}
-                For Each naturalDesignSectionVertex In naturalDesignSection.Walls(BinaryResources.GetInt(1)).S(i).LeftSurface
+                For Each naturalDesignSectionVertex In naturalDesignSection.Walls(BinaryResources.GetInt(1)).Stages(i).LeftSurface
                     surfaceSection.SurfaceLine.AddVertex(New DeepExLink.Vertex _
                                                             (naturalDesignSectionVertex.X, naturalDesignSectionVertex.Y))
                 Next
@@ -48,7 +48,7 @@ Module LegacyProjectImporter
                     .CapStart = CBool(BinaryResources.GetInt(1)), .CapEnd = finalCapEnd,
                     .Positioning = finalPositioning, .SurfaceCategory = BinaryResources.GetInt(1)
                 }
-                For Each naturalDesignSectionVertex In naturalDesignSection.Walls(BinaryResources.GetInt(1)).S(i).RightSurface
+                For Each naturalDesignSectionVertex In naturalDesignSection.Walls(BinaryResources.GetInt(1)).Stages(i).RightSurface
                     surfaceSection.SurfaceLine.AddVertex(New DeepExLink.Vertex _
                                                              (naturalDesignSectionVertex.X, naturalDesignSectionVertex.Y))
                 Next
@@ -60,7 +60,7 @@ Module LegacyProjectImporter
                 If naturalDesignSection.UseRightWall Then
                     surfaceSection = New DeepExLink.SurfaceSectionDx.SurfaceSectionItemDx() With {
                     .CapStart = CBool(BinaryResources.GetInt(1)), .CapEnd = CBool(BinaryResources.GetInt(0)), .Positioning = BinaryResources.GetInt(3), .SurfaceCategory = BinaryResources.GetInt(1)}
-                    For Each naturalDesignSectionVertex In naturalDesignSection.Walls(BinaryResources.GetInt(0)).S(i).RightSurface
+                    For Each naturalDesignSectionVertex In naturalDesignSection.Walls(BinaryResources.GetInt(0)).Stages(i).RightSurface
                         surfaceSection.SurfaceLine.AddVertex(New DeepExLink.Vertex _
                                                                  (naturalDesignSectionVertex.X, naturalDesignSectionVertex.Y))
                     Next
@@ -85,7 +85,7 @@ Module LegacyProjectImporter
             '+++++++++++++++++++++++++++++++++++++++++++++++++++++++
             'handle stage specific data
             '+++++++++++++++++++++++++++++++++++++++++++++++++++++++
-            For Each studyStage In naturalDesignSection.Walls(BinaryResources.GetInt(1)).S
+            For Each studyStage In naturalDesignSection.Walls(BinaryResources.GetInt(1)).Stages
                 Dim miningStageData = New DeepExLink.StageDx With {.Name = studyStage.Name}
             Next
 

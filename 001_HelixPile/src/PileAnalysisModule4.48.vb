@@ -237,7 +237,7 @@ Partial Module PileAnalysisModule4
 
             ' mini_be is the first wall's c.g of the first design section multiplied by
             ' GeneralInfo.v.
-            Dim mini_be As Double = CountryLookup.Project3D.DesignSections(BinaryResources.GetInt(1)).Walls(BinaryResources.GetInt(1)).c.g * CountryLookup.Project3D.GeneralInfo.v
+            Dim mini_be As Double = CountryLookup.Project3D.DesignSections(BinaryResources.GetInt(1)).Walls(BinaryResources.GetInt(1)).GroundWater.g * CountryLookup.Project3D.GeneralInfo.v
             Boring.FemModel = New FeModelImporter(mini_be, h)
             Boring.FemModel.DSindex = g
             Boring.FemModel.Project = CountryLookup.Project3D

@@ -109,7 +109,7 @@ Module ProjectExportHelpers
         Private Sub ExportStagesToModel(ByRef model As SiteModelDx, ByRef dxMain As ProjectModel)
             Dim NumberSelectedStage As Integer = dxMain.MaxNumberOfStages
             For si As Integer = 0 To Math.Min(mDesignSections(0).GetNumberOfStages, NumberSelectedStage)
-                Dim stHolo As StageListHelpers.StageSettings = mDesignSections(0).Walls(0).S(si)
+                Dim stHolo As StageListHelpers.StageSettings = mDesignSections(0).Walls(0).Stages(si)
                 Dim stTag As String = CStr(LegacyProjectImporter.ProjectHelpers.GetStageTagByIndex(si))
                 model.CreateNewStage(stTag, stHolo.Name)
             Next
@@ -298,7 +298,7 @@ Module ProjectExportHelpers
                 Dim neoSurface As New SurfaceSectionDx With {.Tag = sectionTag, .Name = sectionTag}
                 Dim exLayer As SurfaceSectionDx.SurfaceSectionItemDx
                 exLayer = New SurfaceSectionDx.SurfaceSectionItemDx With {.CapStart = True, .CapEnd = False, .Positioning = 0, .SurfaceCategory = 0}
-                For Each pt As GraphDrawing2.DataPoint In legacysection.Walls(0).S(staindex).LeftSurface
+                For Each pt As GraphDrawing2.DataPoint In legacysection.Walls(0).Stages(staindex).LeftSurface
                     exLayer.SurfaceLine.AddVertex(New Vertex(pt.X, pt.Y))
                 Next
 
@@ -313,13 +313,13 @@ Module ProjectExportHelpers
                     RightCap = False
                 End If
                 exLayer = New SurfaceSectionDx.SurfaceSectionItemDx With {.CapStart = False, .CapEnd = RightCap, .Positioning = Rightpositioning, .SurfaceCategory = 0}
-                For Each pt As GraphDrawing2.DataPoint In legacysection.Walls(0).S(staindex).RightSurface
+                For Each pt As GraphDrawing2.DataPoint In legacysection.Walls(0).Stages(staindex).RightSurface
                     exLayer.SurfaceLine.AddVertex(New Vertex(pt.X, pt.Y))
                 Next
                 neoSurface.SectionItems.Add(exLayer)
                 If legacysection.UseRightWall Then
                     Dim curRlayer As New SurfaceSectionDx.SurfaceSectionItemDx With {.CapStart = False, .CapEnd = False, .Positioning = 2, .SurfaceCategory = 0}
-                    For Each pt As GraphDrawing2.DataPoint In legacysection.Walls(1).S(staindex).RightSurface
+                    For Each pt As GraphDrawing2.DataPoint In legacysection.Walls(1).Stages(staindex).RightSurface
                         curRlayer.SurfaceLine.AddVertex(New Vertex(pt.X, pt.Y))
                     Next
                     neoSurface.SectionItems.Add(curRlayer)

@@ -599,7 +599,7 @@ Module RedesignHelpers
                     MSGSelect = MsgBoxResult.Yes
                 End If
                 If MSGSelect = vbYes Then
-                    Tieback.Redesign_TiebackSupportBase(SupportID, ActiveDS, AllProjectInfo.Slots, DesignSections(ActiveDS).Walls(0).MyWall, DesignSections(ActiveDS).Walls(0).c, AllProjectInfo.Borings(DesignSections(ActiveDS).BoringIndex), DesignSections(ActiveDS).Geometry, Nothing, Nothing, AllProjectInfo.Sleeves, ColumnList(0), DesignSections, RedesignMessage, AllProjectInfo)
+                    Tieback.Redesign_TiebackSupportBase(SupportID, ActiveDS, AllProjectInfo.Slots, DesignSections(ActiveDS).Walls(0).MyWall, DesignSections(ActiveDS).Walls(0).GroundWater, AllProjectInfo.Borings(DesignSections(ActiveDS).BoringIndex), DesignSections(ActiveDS).Geometry, Nothing, Nothing, AllProjectInfo.Sleeves, ColumnList(0), DesignSections, RedesignMessage, AllProjectInfo)
 
                     If RedesignMessage <> "" Then
                         If DoWarn = True Then
@@ -908,7 +908,7 @@ Module RedesignHelpers
         End If
     End Sub
     Public Sub Redesign_Wall_DetCriticalFull(ByRef PARAM_R As WallSolver, ByRef SF As SummaryTableBuilder.DesignSection, ByRef rMe As Double(), ByRef rM As Double(), ByRef rPe As Double(), ByRef rP As Double(), ByRef rBL As Integer(), ByRef rBLe As Integer(), ByRef rBST As Integer(), ByRef rBSTe As Integer(), ByRef rSL As Integer(), ByRef rStepIndex As Integer, ByRef CurrentWall As Wall, ByRef MyGeneralInfo As ProjectInfoHelper.ProjectInfo2)
-        Redesign_Wall_DetCriticalFull(PARAM_R, SF.Walls(rStepIndex).S, rMe, rM, rPe, rP, rBL, rBLe, rBST, rBSTe, rSL, CurrentWall, MyGeneralInfo)
+        Redesign_Wall_DetCriticalFull(PARAM_R, SF.Walls(rStepIndex).Stages, rMe, rM, rPe, rP, rBL, rBLe, rBST, rBSTe, rSL, CurrentWall, MyGeneralInfo)
     End Sub
 
     Public Sub Redesign_Wall_DetCriticalFull(ByRef PARAM_R As WallSolver, ByRef SE As List(Of StageSettings), ByRef rMe As Double(), ByRef rM As Double(), ByRef rPe As Double(), ByRef rP As Double(), ByRef rBL As Integer(), ByRef rBLe As Integer(), ByRef rBST As Integer(), ByRef rBSTe As Integer(), ByRef rSL As Integer(), ByRef CurrentWall As Wall, ByRef MyGeneralInfo As ProjectInfoHelper.ProjectInfo2)
@@ -973,39 +973,39 @@ Module RedesignHelpers
                     End If
 
                     If PARAM_R.RES.d(u, w) <> 0 Then
-                        ret0 = PARAM_R.RES.M(u, w) / PARAM_R.RES.d(u, w)
+                        ret0 = PARAM_R.RES.Moment(u, w) / PARAM_R.RES.d(u, w)
                         If ret0 > ret(v) Then
                             ret(v) = ret0
                             rBLt(v) = u
                             rSTt(v) = w
-                            rPt(v) = PARAM_R.RES.P(u, w)
-                            rMt(v) = PARAM_R.RES.M(u, w)
+                            rPt(v) = PARAM_R.RES.Pressure(u, w)
+                            rMt(v) = PARAM_R.RES.Moment(u, w)
                         End If
                     End If
                     If PARAM_R.RES.e(u, w) <> 0 Then
-                        ret0 = PARAM_R.RES.M(u, w) / PARAM_R.RES.e(u, w)
+                        ret0 = PARAM_R.RES.Moment(u, w) / PARAM_R.RES.e(u, w)
                         If ret0 < rt(v) Then
                             rt(v) = ret0
                             reBLt(v) = u
                             reSTt(v) = w
-                            rPet(v) = PARAM_R.RES.P(u, w)
-                            rMet(v) = PARAM_R.RES.M(u, w)
+                            rPet(v) = PARAM_R.RES.Pressure(u, w)
+                            rMet(v) = PARAM_R.RES.Moment(u, w)
                         End If
                     End If
                     If PARAM_R.RES.d(u, w) = 0 Then
-                        If PARAM_R.RES.M(u, w) > rMt(v) Then
+                        If PARAM_R.RES.Moment(u, w) > rMt(v) Then
                             rBLt(v) = u
                             rSTt(v) = w
-                            rPt(v) = PARAM_R.RES.P(u, w)
-                            rMt(v) = PARAM_R.RES.M(u, w)
+                            rPt(v) = PARAM_R.RES.Pressure(u, w)
+                            rMt(v) = PARAM_R.RES.Moment(u, w)
                         End If
                     End If
                     If PARAM_R.RES.e(u, w) = 0 Then
-                        If PARAM_R.RES.M(u, w) < rMet(v) Then
+                        If PARAM_R.RES.Moment(u, w) < rMet(v) Then
                             reBLt(v) = u
                             reSTt(v) = w
-                            rPet(v) = PARAM_R.RES.P(u, w)
-                            rMet(v) = PARAM_R.RES.M(u, w)
+                            rPet(v) = PARAM_R.RES.Pressure(u, w)
+                            rMet(v) = PARAM_R.RES.Moment(u, w)
                         End If
                     End If
                 Next w
@@ -1177,7 +1177,7 @@ L0:
         Dim c0u As Integer
         Dim c0sll As Integer
         Dim c0ssl As Integer
-        Dim cq As Integer = s(SectionIndex).Walls(StepIndex).b.RES.cf
+        Dim cq As Integer = s(SectionIndex).Walls(StepIndex).Settings.RES.cf
         DetermineCriticalWallOrWallementShear(StepIndex, SectionIndex, DoRedesignBasedOnCriticalM, cq, s, rBL, rST, rOK, rM1, c0sll, c0ssl, cup0, c0u, rM0, c1c, c1s, cup1, c1sl)
         Dim rLm As Double
         Dim bi = CType(s(c1c).GetWallSection(c1s, AllProjectInfo), [Wall])
@@ -1195,7 +1195,7 @@ L0:
                 RedesignMessage &= vbNewLine & "Section with No Concrete."
             Else
                 bi = CType(s(C0Listsl).GetWallSection(C0Lists, AllProjectInfo), [Wall])
-                Redesign_WallShearReinforcement(bi, s(C0Listsl).ProjectInfo, s(C0Listsl), C0Lists, RedesignMessage, s(C0Listsl).Walls(C0Lists).b, AllProjectInfo)
+                Redesign_WallShearReinforcement(bi, s(C0Listsl).ProjectInfo, s(C0Listsl), C0Lists, RedesignMessage, s(C0Listsl).Walls(C0Lists).Settings, AllProjectInfo)
             End If
 
         End If

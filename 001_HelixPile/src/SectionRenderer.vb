@@ -234,14 +234,14 @@ Partial Class SectionRenderer
     End Sub
     Friend Sub renderDimensions(theEntityCollection As DrawingProject, ByVal theEntitiesCollection As HelixPile.ObbeNia.classEntitiesCollection, theStage As Integer, theCutoffDimension As Double, ByRef theModel As CountryLookup.ProjectModel)
         Dim WidthArray As Double() = New Double(BinaryResources.GetInt(3) - 1) {}
-        Dim theSectionWallProperties1 As WallRenderer = New WallRenderer(thisSection.GetWallSection(BinaryResources.GetInt(1), theModel), Project, thisSection.MyWallIndex(BinaryResources.GetInt(1)), Nothing, thisSection.Walls(BinaryResources.GetInt(1)).MyWall, thisSection.Walls(BinaryResources.GetInt(1)).b)
+        Dim theSectionWallProperties1 As WallRenderer = New WallRenderer(thisSection.GetWallSection(BinaryResources.GetInt(1), theModel), Project, thisSection.MyWallIndex(BinaryResources.GetInt(1)), Nothing, thisSection.Walls(BinaryResources.GetInt(1)).MyWall, thisSection.Walls(BinaryResources.GetInt(1)).Settings)
         WidthArray(BinaryResources.GetInt(1)) = thisSection.Walls(BinaryResources.GetInt(1)).MyWall.WallWidth()
         Dim leftWallMinHeight As Double = theSectionWallProperties1.ExcavationSection.Top
         Dim rightWallMinHeight As Double = theSectionWallProperties1.ExcavationSection.Top
         Dim txtHt As Double = theEntityCollection.Settings.baseTxtHt
         Dim theSectionWallProperties2 As WallRenderer = Nothing
         If thisSection.UseRightWall = True Then
-            theSectionWallProperties2 = New WallRenderer(thisSection.GetWallSection(BinaryResources.GetInt(0), theModel), Project, thisSection.MyWallIndex(BinaryResources.GetInt(0)), Nothing, thisSection.Walls(BinaryResources.GetInt(0)).MyWall, thisSection.Walls(BinaryResources.GetInt(0)).b)
+            theSectionWallProperties2 = New WallRenderer(thisSection.GetWallSection(BinaryResources.GetInt(0), theModel), Project, thisSection.MyWallIndex(BinaryResources.GetInt(0)), Nothing, thisSection.Walls(BinaryResources.GetInt(0)).MyWall, thisSection.Walls(BinaryResources.GetInt(0)).Settings)
             WidthArray(BinaryResources.GetInt(0)) = thisSection.Walls(BinaryResources.GetInt(0)).MyWall.WallWidth()
             rightWallMinHeight = theSectionWallProperties2.ExcavationSection.Top
         End If
@@ -533,12 +533,12 @@ Partial Class SectionRenderer
 
         If theEntityCollection.Settings.b = True Then
             Dim theWallStruct As WallDesign.Wall = thisSection.GetWallSection(BinaryResources.GetInt(1), theProvider)
-            Dim nuOrigini As Double = New WallRenderer(theWallStruct, Project, thisSection.MyWallIndex(BinaryResources.GetInt(1)), Nothing, thisSection.Walls(BinaryResources.GetInt(1)).MyWall, thisSection.Walls(BinaryResources.GetInt(1)).b).ExcavationSection.X - unWraperLLTOP
+            Dim nuOrigini As Double = New WallRenderer(theWallStruct, Project, thisSection.MyWallIndex(BinaryResources.GetInt(1)), Nothing, thisSection.Walls(BinaryResources.GetInt(1)).MyWall, thisSection.Walls(BinaryResources.GetInt(1)).Settings).ExcavationSection.X - unWraperLLTOP
             Dim diagramPositionX = Math.Min(tempStartSurfaceVertex.X - BinaryResources.GetDouble(85) * txtHt - theEntityCollection.Settings.settingCutOffDistance, nuOrigini)
             If theEntityCollection.Settings.settingsShowElevationAxes Then renderElevationAxis(theEntityCollection.Entities, New HelixPile.ObbeNia.sVertexType(diagramPositionX, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8)), txtHt, _dimensionLayer, BinaryResources.GetInt(1))
         Else
             Dim theWallStruct As WallDesign.Wall = thisSection.GetWallSection(BinaryResources.GetInt(0), theProvider)
-            Dim currentWallStruct As New WallRenderer(theWallStruct, Project, thisSection.MyWallIndex(BinaryResources.GetInt(0)), Nothing, thisSection.Walls(BinaryResources.GetInt(0)).MyWall, thisSection.Walls(BinaryResources.GetInt(0)).b)
+            Dim currentWallStruct As New WallRenderer(theWallStruct, Project, thisSection.MyWallIndex(BinaryResources.GetInt(0)), Nothing, thisSection.Walls(BinaryResources.GetInt(0)).MyWall, thisSection.Walls(BinaryResources.GetInt(0)).Settings)
             Dim unWraped As Double = currentWallStruct.ExcavationSection.X + currentWallStruct.WallData.Width + unWraperLLTOP
             Dim diagramPositionX = Math.Max(tempEndSurface1Vertex.X + BinaryResources.GetDouble(85) * txtHt + theEntityCollection.Settings.settingCutOffDistance, unWraped)
             If theEntityCollection.Settings.settingsShowElevationAxes Then renderElevationAxis(theEntityCollection.Entities, New HelixPile.ObbeNia.sVertexType(diagramPositionX, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8)), txtHt, _dimensionLayer, BinaryResources.GetInt(0))
@@ -562,7 +562,7 @@ Partial Class SectionRenderer
         If theView = BinaryResources.GetInt(1) Or theView = BinaryResources.GetInt(3) Then
 
             Dim theWallStruct As WallDesign.Wall = thisSection.GetWallSection(BinaryResources.GetInt(1), theModel)
-            Dim theSectionWallProperties As WallRenderer = New WallRenderer(theWallStruct, Project, thisSection.MyWallIndex(BinaryResources.GetInt(1)), Nothing, thisSection.Walls(BinaryResources.GetInt(1)).MyWall, thisSection.Walls(BinaryResources.GetInt(1)).b)
+            Dim theSectionWallProperties As WallRenderer = New WallRenderer(theWallStruct, Project, thisSection.MyWallIndex(BinaryResources.GetInt(1)), Nothing, thisSection.Walls(BinaryResources.GetInt(1)).MyWall, thisSection.Walls(BinaryResources.GetInt(1)).Settings)
             Dim tempLastSurfaceVertexRightSurface As HelixPile.ObbeNia.sVertexType = theSurface(BinaryResources.GetInt(1)).getLastVertex
             Dim tempLastSurfaceVertexLeftSurface As HelixPile.ObbeNia.sVertexType = theSurface(BinaryResources.GetInt(1)).vertex(theSurface(BinaryResources.GetInt(1)).maxVertex() - BinaryResources.GetInt(0))
             Dim tempStartSurfaceVertexRightSurface As HelixPile.ObbeNia.sVertexType = theSurface(BinaryResources.GetInt(0)).vertex(BinaryResources.GetInt(1))
@@ -590,7 +590,7 @@ Partial Class SectionRenderer
         'RIGHT WALL
         If thisSection.UseRightWall And (theView = BinaryResources.GetInt(0) Or theView = BinaryResources.GetInt(3)) Then
             Dim theWallStruct As WallDesign.Wall = thisSection.GetWallSection(BinaryResources.GetInt(0), theModel)
-            Dim theSectionWallProperties As New WallRenderer(theWallStruct, Project, thisSection.MyWallIndex(BinaryResources.GetInt(0)), Nothing, thisSection.Walls(BinaryResources.GetInt(0)).MyWall, thisSection.Walls(BinaryResources.GetInt(0)).b)
+            Dim theSectionWallProperties As New WallRenderer(theWallStruct, Project, thisSection.MyWallIndex(BinaryResources.GetInt(0)), Nothing, thisSection.Walls(BinaryResources.GetInt(0)).MyWall, thisSection.Walls(BinaryResources.GetInt(0)).Settings)
             Dim tempLastSurfaceVertexRightSurface As HelixPile.ObbeNia.sVertexType = theSurface(theSurface.Count - BinaryResources.GetInt(3)).getLastVertex
             Dim tempLastSurfaceVertexLeftSurface As HelixPile.ObbeNia.sVertexType = theSurface(theSurface.Count - BinaryResources.GetInt(3)).vertex(theSurface(theSurface.Count - BinaryResources.GetInt(3)).maxVertex() - BinaryResources.GetInt(0))
             Dim tempStartSurfaceVertexRightSurface As HelixPile.ObbeNia.sVertexType = theSurface(theSurface.Count - BinaryResources.GetInt(0)).vertex(BinaryResources.GetInt(1))

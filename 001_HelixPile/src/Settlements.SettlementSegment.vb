@@ -140,7 +140,7 @@ Partial Module Settlements
             GeometryHelpers.Copy_Node3D(nodes(segment.EndNodeId), Node2)
             Dim stageNumber As Integer
             stageNumber = Math.Min(stage, designSections(sectionIndex).GetNumberOfStages)
-            SetFromStage(designSections(sectionIndex).Walls(wallNumber).S(stageNumber), stageNumber, wallNumber, sectionIndex, perimeterIndex)
+            SetFromStage(designSections(sectionIndex).Walls(wallNumber).Stages(stageNumber), stageNumber, wallNumber, sectionIndex, perimeterIndex)
             WallPerimeter = perimeterIndex
             WallIndex = wallNumber
             WallSegIndex = segmentIndex 'v9.530

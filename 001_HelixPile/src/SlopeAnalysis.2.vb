@@ -291,8 +291,8 @@ Partial Public Class SlopeAnalysis
                                  ByRef UseSM As Boolean, ByRef ShearConnectors As FileUtilities.LogFile, ByRef useSF As Boolean, ByRef MyWalls() As WallDesign.Wall, ByRef SlabSoil As CountryLookup.ProjectModel) As Double
         MresistWalls = 0.0#
         For iWall As Integer = BinaryResources.GetInt(1) To myProfile.GetNumberOfWalls() Step BinaryResources.GetInt(0)
-            If myProfile.Walls(iWall).S(i).fa Then
-                MresistWalls += M_FX_resist_Wall(i, IsCentral, ReinfTypeC, FDC, myProfile.Walls(iWall).b, F, GeoTol, myProfile.Walls(iWall).S(i), myProfile, BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), BinaryResources.GetInt(0) <> 0, MresistWB, iWall, MyMaterials, FGeo, MyStages, UseSM, ShearConnectors, useSF, MyWalls, SlabSoil)
+            If myProfile.Walls(iWall).Stages(i).fa Then
+                MresistWalls += M_FX_resist_Wall(i, IsCentral, ReinfTypeC, FDC, myProfile.Walls(iWall).Settings, F, GeoTol, myProfile.Walls(iWall).Stages(i), myProfile, BinaryResources.GetDouble(9), BinaryResources.GetDouble(9), BinaryResources.GetInt(0) <> 0, MresistWB, iWall, MyMaterials, FGeo, MyStages, UseSM, ShearConnectors, useSF, MyWalls, SlabSoil)
             End If 'is Wall active on slice I,Is
         Next
 
@@ -315,8 +315,8 @@ Partial Public Class SlopeAnalysis
             End If
         Next
         If OK Then
-            Dim WTac As Double = myProfile.Walls(MyX).S(i).WallTopActive
-            Dim WBac As Double = myProfile.Walls(MyX).S(i).WallBottomActive
+            Dim WTac As Double = myProfile.Walls(MyX).Stages(i).WallTopActive
+            Dim WBac As Double = myProfile.Walls(MyX).Stages(i).WallBottomActive
             XB = FDC.Slices(i1).BottomLeftY
             ' The slice base must lie within the active top and bottom of the wall at this stage.
             If Not (XB > WTac Or XB < WBac) Then
@@ -371,7 +371,7 @@ Partial Public Class SlopeAnalysis
                         T = BinaryResources.GetDouble(8)
                         Dim Fxil(F.NodeCount() + BinaryResources.GetInt(0) - 1) As Double, wFXil(F.NodeCount() + BinaryResources.GetInt(0) - 1) As Double, Nxt As Double, ivert As Integer
                         ivert = F.NodeCount()
-                        If myProfile.UseSprings And myProfile.Walls(BinaryResources.GetInt(1)).S(i).SpringIsCalculated Then
+                        If myProfile.UseSprings And myProfile.Walls(BinaryResources.GetInt(1)).Stages(i).SpringIsCalculated Then
                             ivert = F.NodeCount()
                         Else
                             ' Without calculated springs, integration stops at the node nearest
@@ -379,9 +379,9 @@ Partial Public Class SlopeAnalysis
                             Nxt = WallTranferLength(i, myProfile, MyX, XB, FGeo, MyStages, MyMaterials, UseSM, ShearConnectors, useSF, MyWalls, SlabSoil)
                             ivert = WallDesign.Find_iAtEL(F, Nxt)
                         End If
-                        If myProfile.UseSprings And myProfile.Walls(BinaryResources.GetInt(1)).S(i).SpringIsCalculated Then
+                        If myProfile.UseSprings And myProfile.Walls(BinaryResources.GetInt(1)).Stages(i).SpringIsCalculated Then
                             varr1 = BinaryResources.GetDouble(9)
-                            varr1 = myProfile.Walls(MyX).S(i).bu 'get resultant shear Force
+                            varr1 = myProfile.Walls(MyX).Stages(i).bu 'get resultant shear Force
                             For im As Integer = iB To ivert Step BinaryResources.GetInt(0)
                                 ' With springs, varr1 is first set and then replaced by the stored
                                 ' resultant shear bu, so only bu is passed on.
@@ -432,7 +432,7 @@ Partial Public Class SlopeAnalysis
 
         ' A setting at case level overrides the wall-stage setting on the next line, because it is
         ' assigned last.
-        If FDC.Walls(BinaryResources.GetInt(1)).S(iStage).UseWallFS Then FS_WallCapacity_Used = FDC.Walls(BinaryResources.GetInt(1)).S(iStage).FS_STR_Wall
+        If FDC.Walls(BinaryResources.GetInt(1)).Stages(iStage).UseWallFS Then FS_WallCapacity_Used = FDC.Walls(BinaryResources.GetInt(1)).Stages(iStage).FS_STR_Wall
         If MyStages.Cases(BinaryResources.GetInt(1)).UseWallFS Then FS_WallCapacity_Used = MyStages.Cases(BinaryResources.GetInt(1)).F_Wall
 
         ' For a concrete or steel wall whose code record has the flag set, the factor is returned
@@ -536,11 +536,11 @@ Partial Public Class SlopeAnalysis
             If OK Then
                 Select Case IsCentral
                     Case 0
-                        Yw = FDC.Walls(BinaryResources.GetInt(1)).S(i).WallTopActive
-                        Ymineq = FDC.Walls(BinaryResources.GetInt(1)).S(i).WallBottomActive
+                        Yw = FDC.Walls(BinaryResources.GetInt(1)).Stages(i).WallTopActive
+                        Ymineq = FDC.Walls(BinaryResources.GetInt(1)).Stages(i).WallBottomActive
                     Case BinaryResources.GetInt(0)
-                        Yw = FDC.Walls(BinaryResources.GetInt(0)).S(i).WallTopActive
-                        Ymineq = FDC.Walls(BinaryResources.GetInt(0)).S(i).WallBottomActive
+                        Yw = FDC.Walls(BinaryResources.GetInt(0)).Stages(i).WallTopActive
+                        Ymineq = FDC.Walls(BinaryResources.GetInt(0)).Stages(i).WallBottomActive
                 End Select
                 eq = a.Slices(i11).BottomLeftY
                 ' The base must lie within the active wall range, and a node must be found at that
@@ -563,7 +563,7 @@ Partial Public Class SlopeAnalysis
             XXil = -1
             ' XXil is reset before each call so that a wall with no slice cannot reuse the index
             ' from the previous wall.
-            Lf = FZ_resist_Wall(i, a, FDC.Walls(IsCentral).b, FDC, IsCentral, MyStages, XXil)
+            Lf = FZ_resist_Wall(i, a, FDC.Walls(IsCentral).Settings, FDC, IsCentral, MyStages, XXil)
             ' The force is split equally between the two neighbouring slices, and the wall slice
             ' itself gets none. A wall on the first or last slice adds nothing, because it lacks a
             ' neighbour on one side.

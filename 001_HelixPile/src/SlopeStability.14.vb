@@ -23,7 +23,7 @@ Partial Module SlopeStability
             End If
         Next
 
-        Text = Text & OutputSpacing & "'set soil code to " & p.Walls(0).S(Stageindex).Name & " kN/m"
+        Text = Text & OutputSpacing & "'set soil code to " & p.Walls(0).Stages(Stageindex).Name & " kN/m"
 
         'find the soil support
         'code from Determine_A_L_Adjust_ForAllSupports
@@ -111,7 +111,7 @@ Partial Module SlopeStability
             End If
         Next
 
-        Text = Text & OutputSpacing & "'set soil code to " & p.Walls(0).S(Stageindex).Name & " kN/m"
+        Text = Text & OutputSpacing & "'set soil code to " & p.Walls(0).Stages(Stageindex).Name & " kN/m"
 
         'find the soil support
         'code from Determine_A_L_Adjust_ForAllSupports

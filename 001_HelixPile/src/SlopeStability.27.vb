@@ -102,8 +102,8 @@ Partial Module SlopeStability
 
                 For j = 0 To Wstage
                     '   set to false
-                    xls_.Walls(0).S(j).SpringIsCalculated = False
-                    If xls_.UseRightWall Then xls_.Walls(1).S(j).SpringIsCalculated = False
+                    xls_.Walls(0).Stages(j).SpringIsCalculated = False
+                    If xls_.UseRightWall Then xls_.Walls(1).Stages(j).SpringIsCalculated = False
                 Next
 
                 '   qui devo cercare per ogni fase
@@ -125,23 +125,23 @@ Partial Module SlopeStability
 
                     If SLS Then
                         If (str_ = "TA") Then
-                            xls_.Walls(0).S(j).SpringIsCalculated = False
+                            xls_.Walls(0).Stages(j).SpringIsCalculated = False
                         Else
-                            xls_.Walls(0).S(j).SpringIsCalculated = True
-                            xls_.Walls(0).S(j).IsCalculated = True
-                            If xls_.UseRightWall Then xls_.Walls(1).S(j).IsCalculated = True
+                            xls_.Walls(0).Stages(j).SpringIsCalculated = True
+                            xls_.Walls(0).Stages(j).IsCalculated = True
+                            If xls_.UseRightWall Then xls_.Walls(1).Stages(j).IsCalculated = True
                         End If
                     Else
                         If str_ = "CA" Then
-                            xls_.Walls(0).S(j).SpringIsCalculated = False
+                            xls_.Walls(0).Stages(j).SpringIsCalculated = False
                         Else
-                            xls_.Walls(0).S(j).SpringIsCalculated = True
-                            xls_.Walls(0).S(j).IsCalculated = True
-                            If xls_.UseRightWall Then xls_.Walls(1).S(j).IsCalculated = True
+                            xls_.Walls(0).Stages(j).SpringIsCalculated = True
+                            xls_.Walls(0).Stages(j).IsCalculated = True
+                            If xls_.UseRightWall Then xls_.Walls(1).Stages(j).IsCalculated = True
                         End If
                     End If
 
-                    If xls_.UseRightWall Then xls_.Walls(1).S(j).SpringIsCalculated = xls_.Walls(0).S(j).SpringIsCalculated
+                    If xls_.UseRightWall Then xls_.Walls(1).Stages(j).SpringIsCalculated = xls_.Walls(0).Stages(j).SpringIsCalculated
 
                     If (isAfterEarthquake) Then
                         tmpStr += "F" & j & " " & str_ & vbCrLf

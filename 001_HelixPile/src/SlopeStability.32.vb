@@ -99,7 +99,7 @@ Partial Module SlopeStability
         If Suelo.SoilType = 1 Then
             CP(Amax) = BinaryResources.GetDouble(3)
         End If
-        PoreLine(Amax) = FlowBoundaryHelpers.Water_EL(s, Contornos, Y(Amax), FS.RES.x, Stratum.Walls(0).S(s))
+        PoreLine(Amax) = FlowBoundaryHelpers.Water_EL(s, Contornos, Y(Amax), FS.RES.x, Stratum.Walls(0).Stages(s))
         Wi(Amax) = SurfaceCalculations.SVE(SlabProps.Slabs, s, Y(Amax), Xx(Amax), PoreLine(Amax), BinaryResources.GetDouble(8), ppProbeLine, ppInters, qline, False, NES, Slices, Stratum, False, Submerged, SoilLayers, True, SlabProps)
         ' xh is the X of the last right-surface point for an upward line and of the first
         ' left-surface point otherwise. Later water lookups clamp their Y at xh with Min or Max to
@@ -142,7 +142,7 @@ Partial Module SlopeStability
         If Suelo.SoilType = 1 Then
             CP(Amax) = BinaryResources.GetDouble(3)
         End If
-        PoreLine(0) = FlowBoundaryHelpers.Water_EL(s, Contornos, Y(0), FS.RES.x, Stratum.Walls(0).S(s))
+        PoreLine(0) = FlowBoundaryHelpers.Water_EL(s, Contornos, Y(0), FS.RES.x, Stratum.Walls(0).Stages(s))
         Wi(0) = SurfaceCalculations.SVE(SlabProps.Slabs, s, Y(0), Xx(0), PoreLine(0), BinaryResources.GetDouble(8), ppProbeLine, ppInters, qline, False, NES, Slices, Stratum, False, Submerged, SoilLayers, True, SlabProps)
         hmedia(0) = FlowBoundaryHelpers.Water_UatXYZ(s, Contornos, qline, ppProbeLine, OBLine, Y(0), Xx(0), BinaryResources.GetDouble(8), NES, Stratum.ProjectInfo, Stratum, FS, SlabProps)
         ' g0 is the X change per unit Y of the straight trial line, and interior nodes are
@@ -159,7 +159,7 @@ Partial Module SlopeStability
             Inferior = i - 1
             Y(i) = Y(0) + dy * i
             Xx(i) = Xx(0) + (Y(i) - Y(0)) * g0
-            PoreLine(i) = FlowBoundaryHelpers.Water_EL(s, Contornos, Y(i), FS.RES.x, Stratum.Walls(0).S(s))
+            PoreLine(i) = FlowBoundaryHelpers.Water_EL(s, Contornos, Y(i), FS.RES.x, Stratum.Walls(0).Stages(s))
             Suelo = UnitConversions.SoilAt_XYZ(s, Y(i), Xx(i), ppProbeLine, ppInters, qline, Slices, SoilLayers, False, Stratum, Submerged, False, False, SlabProps.Slabs, SlabProps, BinaryResources.GetDouble(8))
             SoilSectionDev(i) = Suelo.Cohesion / ConvRes
             If Suelo.SoilType = 1 Then
@@ -240,7 +240,7 @@ Partial Module SlopeStability
         Else
             hmedia(i) = FlowBoundaryHelpers.Water_UatXYZ(s, Contornos, qline, ppProbeLine, OBLine, Math.Max(Y(i), xh), Xx(i), BinaryResources.GetDouble(8), NES, Stratum.ProjectInfo, Stratum, FS, SlabProps)
         End If
-        PoreLine(i) = FlowBoundaryHelpers.Water_EL(s, Contornos, Y(i), qline.X, Stratum.Walls(0).S(s))
+        PoreLine(i) = FlowBoundaryHelpers.Water_EL(s, Contornos, Y(i), qline.X, Stratum.Walls(0).Stages(s))
         ui2(Inferior) = (SoilStress(i) + SoilStress(Inferior)) * DxB(Inferior) / BinaryResources.GetDouble(11)
         QuBishop = QuBishop + ui2(Inferior)
         ui3(Inferior) = (hmedia(i) + hmedia(Inferior)) * Dz(Inferior) / BinaryResources.GetDouble(11)

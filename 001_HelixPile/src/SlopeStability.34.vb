@@ -103,7 +103,7 @@ Partial Module SlopeStability
             SoilPt = UnitConversions.SoilAt_XYZ(ss, Zp(k), Xw(k) - BinaryResources.GetDouble(16), BH, ZS, BC, Vixn, water, BinaryResources.GetInt(1) <> 0, Proj, SVE_Use, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, DEEPSOIL.Slabs, DEEPSOIL, BinaryResources.GetDouble(8))
             CC(k) = SoilPt.Cohesion / CohUnit
             PKA(k) = SoilPt.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
-            UDepth(k) = FlowBoundaryHelpers.Water_EL(ss, D, Zp(k), PP.RES.x, Proj.Walls(BinaryResources.GetInt(1)).S(ss))
+            UDepth(k) = FlowBoundaryHelpers.Water_EL(ss, D, Zp(k), PP.RES.x, Proj.Walls(BinaryResources.GetInt(1)).Stages(ss))
             OGammaS(k) = SurfaceCalculations.SVE(DEEPSOIL.Slabs, ss, Zp(k), Xw(k), Xw(k), BinaryResources.GetDouble(8), BH, ZS, BC, BinaryResources.GetInt(1) <> 0, nEQ, Vixn, Proj, BinaryResources.GetInt(1) <> 0, SVE_Use, water, BinaryResources.GetInt(0) <> 0, DEEPSOIL)
             If y >= x Then
                 ByElDev = BH.RightSurface(BH.RightSurface.GetUpperBound(BinaryResources.GetInt(1))).X
@@ -138,7 +138,7 @@ Partial Module SlopeStability
             If SoilPt.SoilType = BinaryResources.GetInt(0) Then
                 phiA_peak(k) = BinaryResources.GetDouble(3)
             End If
-            UDepth(BinaryResources.GetInt(1)) = FlowBoundaryHelpers.Water_EL(ss, D, Zp(BinaryResources.GetInt(1)), PP.RES.x, Proj.Walls(BinaryResources.GetInt(1)).S(ss))
+            UDepth(BinaryResources.GetInt(1)) = FlowBoundaryHelpers.Water_EL(ss, D, Zp(BinaryResources.GetInt(1)), PP.RES.x, Proj.Walls(BinaryResources.GetInt(1)).Stages(ss))
             OGammaS(BinaryResources.GetInt(1)) = SurfaceCalculations.SVE(DEEPSOIL.Slabs, ss, Zp(BinaryResources.GetInt(1)), Xw(BinaryResources.GetInt(1)), UDepth(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), BH, ZS, BC, BinaryResources.GetInt(1) <> 0, nEQ, Vixn, Proj, BinaryResources.GetInt(1) <> 0, SVE_Use, water, BinaryResources.GetInt(0) <> 0, DEEPSOIL)
             Uy(BinaryResources.GetInt(1)) = FlowBoundaryHelpers.Water_UatXYZ(ss, D, BC, BH, BW, Zp(BinaryResources.GetInt(1)), Xw(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), nEQ, Proj.ProjectInfo, Proj, PP, DEEPSOIL)
             ' Xw varies linearly with Zp between the two end nodes. Example: if Xw goes from 2 to
@@ -155,7 +155,7 @@ Partial Module SlopeStability
                 M1 = j - BinaryResources.GetInt(0)
                 Zp(j) = Zp(BinaryResources.GetInt(1)) + AttackDist * j
                 Xw(j) = Xw(BinaryResources.GetInt(1)) + (Zp(j) - Zp(BinaryResources.GetInt(1))) * TerangiDeviation
-                UDepth(j) = FlowBoundaryHelpers.Water_EL(ss, D, Zp(j), PP.RES.x, Proj.Walls(BinaryResources.GetInt(1)).S(ss))
+                UDepth(j) = FlowBoundaryHelpers.Water_EL(ss, D, Zp(j), PP.RES.x, Proj.Walls(BinaryResources.GetInt(1)).Stages(ss))
                 SoilPt = UnitConversions.SoilAt_XYZ(ss, Zp(j), Xw(j), BH, ZS, BC, Vixn, water, BinaryResources.GetInt(1) <> 0, Proj, SVE_Use, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, DEEPSOIL.Slabs, DEEPSOIL, BinaryResources.GetDouble(8))
                 CC(j) = SoilPt.Cohesion / CohUnit
                 PKA(j) = SoilPt.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
@@ -242,7 +242,7 @@ Partial Module SlopeStability
                 Uy(j) = FlowBoundaryHelpers.Water_UatXYZ(ss, D, BC, BH, BW, Max(Zp(j), ByElDev), Xw(j), BinaryResources.GetDouble(8), nEQ, Proj.ProjectInfo, Proj, PP, DEEPSOIL)
             End If
 
-            UDepth(j) = FlowBoundaryHelpers.Water_EL(ss, D, Zp(j), BC.X, Proj.Walls(BinaryResources.GetInt(1)).S(ss))
+            UDepth(j) = FlowBoundaryHelpers.Water_EL(ss, D, Zp(j), BC.X, Proj.Walls(BinaryResources.GetInt(1)).Stages(ss))
 
             RX(M1) = (QW(j) + QW(M1)) * deltaZ(M1) / BinaryResources.GetDouble(11)
             fst = fst + RX(M1)

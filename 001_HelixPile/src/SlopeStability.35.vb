@@ -136,8 +136,8 @@ Partial Module SlopeStability
                                                   ByRef WRKGEOL As SummaryTableBuilder.DesignSection,
                                                   ByRef index As Integer, ByRef landside As List(Of EarthPressure.SoilLayer2)) As List(Of AnalysisOptions)
         Dim myECSz As New List(Of AnalysisOptions)
-        Dim sx2D As Double = WRKGEOL.Walls(index).S(0).GetSurfaceELleftX
-        Dim dx2D As Double = WRKGEOL.Walls(index).S(0).RightSurface(0).X
+        Dim sx2D As Double = WRKGEOL.Walls(index).Stages(0).GetSurfaceELleftX
+        Dim dx2D As Double = WRKGEOL.Walls(index).Stages(0).RightSurface(0).X
         Dim MaxSTnum As Integer = WRKGEOL.GetNumberOfStages
         For Each cSz As SoilModel.SoilZone In WRKGEOL.SoilZones
             Dim myECSz1, myECSz2 As List(Of AnalysisOptions)
@@ -344,10 +344,10 @@ Partial Module SlopeStability
         Next
         For myG As Integer = 0 To WRKGEOL.GetNumberOfWalls
             For i = 0 To WRKGEOL.GetNumberOfStages
-                If WRKGEOL.Walls(myG).S(i).ak Or WRKGEOL.Walls(myG).S(i).at Then
+                If WRKGEOL.Walls(myG).Stages(i).ak Or WRKGEOL.Walls(myG).Stages(i).at Then
                     Return True
                 End If
-                If WRKGEOL.Walls(myG).S(i).FactorSet.ConsiderArching Then
+                If WRKGEOL.Walls(myG).Stages(i).FactorSet.ConsiderArching Then
                     Return True
                 End If
             Next

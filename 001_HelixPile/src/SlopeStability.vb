@@ -68,7 +68,7 @@ Partial Module SlopeStability
             BottomImpactFactor(i) = SoilSpringSetup.MseCalculator.SteppedWalls_ImpactFactor(
                                i,
                               a.Walls(0).MyWall, a.Walls(1).MyWall,
-                              a.Walls(0).S(i), a.Walls(1).S(i),
+                              a.Walls(0).Stages(i), a.Walls(1).Stages(i),
                               ApplyImpactFactors, SubTitleImpact,
                               SubTitleH & " We ignore part of Impact Stresses below the point of excavation+6.00m",
                               False, FF, a.ProjectInfo)
@@ -82,34 +82,34 @@ Partial Module SlopeStability
 
                 StageRef(i) = 0
                 NegExc(i) = 1
-                a.Walls(1).S(i).SpringIsCalculated = False
+                a.Walls(1).Stages(i).SpringIsCalculated = False
 
                 'Ορισμός iExc 
-                a.Walls(0).b.RES.bb(i) = WallDesign.Find_iExc(a.Walls(0).b, a.Walls(0).S(i))
+                a.Walls(0).Settings.RES.bb(i) = WallDesign.Find_iExc(a.Walls(0).Settings, a.Walls(0).Stages(i))
 
 
                 ' περνάει να εξεταστεί μαζί με τα αποχωμετπικας για PARATIE
                 SoilSpringSetup.MseCalculator.SetImpactStresses_MyWToW2(i,
-                                a.Walls(0).b, a.Walls(1).b,
-                                a.Walls(0).S(i), -1,
+                                a.Walls(0).Settings, a.Walls(1).Settings,
+                                a.Walls(0).Stages(i), -1,
                                 BottomImpactFactor(i),
                                 iExc(i), iExcStart(i), iExcEnd(i),
                                 ImpactFactor(i), xImpactFactor(i),
-                                a.Walls(0).MyWall, a.Walls(1).S(i))
+                                a.Walls(0).MyWall, a.Walls(1).Stages(i))
 
                 StageFlag(i) = True
             End If
 
             If ApplyImpactFactors = False And BottomImpactFactor(i) > 8 Then
-                a.Walls(0).S(i).SpringIsCalculated = False
+                a.Walls(0).Stages(i).SpringIsCalculated = False
                 StageRef(i) = 1
                 NegExc(i) = 0
                 'Ορισμός iExc 
-                a.Walls(1).b.RES.bb(i) = WallDesign.Find_iExc(a.Walls(1).b, a.Walls(1).S(i))
+                a.Walls(1).Settings.RES.bb(i) = WallDesign.Find_iExc(a.Walls(1).Settings, a.Walls(1).Stages(i))
 
                 SoilSpringSetup.MseCalculator.SetImpactStresses_MyWToW2(i,
-                                a.Walls(1).b, a.Walls(0).b,
-                                a.Walls(1).S(i), -1, BottomImpactFactor(i), iExc(i), iExcStart(i), iExcEnd(i), ImpactFactor(i), xImpactFactor(i), a.Walls(1).MyWall, a.Walls(0).S(i))
+                                a.Walls(1).Settings, a.Walls(0).Settings,
+                                a.Walls(1).Stages(i), -1, BottomImpactFactor(i), iExc(i), iExcStart(i), iExcEnd(i), ImpactFactor(i), xImpactFactor(i), a.Walls(1).MyWall, a.Walls(0).Stages(i))
 
                 StageFlag(i) = True
             End If

@@ -172,9 +172,9 @@ Partial Module SlopeStability2
                     dX = Soils.Walls(iLayer).MyWall.X
                     dY = Soils.Walls(iLayer).MyWall.Top - Soils.Walls(iLayer).MyWall.L - SSS.Rs_FromBot
                 Case BinaryResources.GetInt(0)
-                    R_Start = Math.Sqrt((R - Soils.Walls(iLayer).MyWall.X) ^ BinaryResources.GetDouble(11) + (BotR - (Soils.Walls(iLayer).b.RES.EL(Soils.Walls(iLayer).b.RES.bb(iRadius)) - SSS.Rs_FromSub)) ^ BinaryResources.GetDouble(11))
+                    R_Start = Math.Sqrt((R - Soils.Walls(iLayer).MyWall.X) ^ BinaryResources.GetDouble(11) + (BotR - (Soils.Walls(iLayer).Settings.RES.EL(Soils.Walls(iLayer).Settings.RES.bb(iRadius)) - SSS.Rs_FromSub)) ^ BinaryResources.GetDouble(11))
                     dX = Soils.Walls(iLayer).MyWall.X
-                    dY = Soils.Walls(iLayer).b.RES.EL(Soils.Walls(iLayer).b.RES.bb(iRadius)) - SSS.Rs_FromSub
+                    dY = Soils.Walls(iLayer).Settings.RES.EL(Soils.Walls(iLayer).Settings.RES.bb(iRadius)) - SSS.Rs_FromSub
             End Select
             Select Case SSS.R_FinType
                 Case 0
@@ -265,8 +265,8 @@ Partial Module SlopeStability2
             Case 1 : ss = TextDecoder.Decode("2%8S", 62237)
             Case 3 : ss = TextDecoder.Decode("1=}8", 57688)
         End Select
-        If Soils.Walls(BinaryResources.GetInt(1)).S(NumDec).FSslopeMinSuggested > BinaryResources.GetDouble(8) Then
-            ss = ss & TextDecoder.Decode("!s=", 60236) & Math.Round(Soils.Walls(BinaryResources.GetInt(1)).S(NumDec).FSslopeMinSuggested, BinaryResources.GetInt(2))
+        If Soils.Walls(BinaryResources.GetInt(1)).Stages(NumDec).FSslopeMinSuggested > BinaryResources.GetDouble(8) Then
+            ss = ss & TextDecoder.Decode("!s=", 60236) & Math.Round(Soils.Walls(BinaryResources.GetInt(1)).Stages(NumDec).FSslopeMinSuggested, BinaryResources.GetInt(2))
         End If
         Dim s1 As String
         s1 = s1 & ss & TextDecoder.Decode("2\", 58235)

@@ -103,18 +103,18 @@ Partial Module SlopeStability2
                 End If
             End If
             s1 = s1 & s2 & vbCrLf
-        ElseIf PI.Walls(1).S(1).UseMultipleCodes Then
+        ElseIf PI.Walls(1).Stages(1).UseMultipleCodes Then
             If SLOPE.IsNailLayoutFixed Then
                 s2 += "Using model method: "
             Else
                 s2 = "Using model method: "
             End If
             s1 = s1 & s2 & vbCrLf
-        ElseIf PI.Walls(1).S(CurStage).SoilCode_Use Then
+        ElseIf PI.Walls(1).Stages(CurStage).SoilCode_Use Then
             If SLOPE.IsNailLayoutFixed Then
-                s2 = "Soil Code: " & SoilCodeDefaults.Columns(PI.Walls(1).S(CurStage).SoilCode_Index).S(PI.Walls(1).S(CurStage).SoilCode_Case).F_QskinNailsTests
+                s2 = "Soil Code: " & SoilCodeDefaults.Columns(PI.Walls(1).Stages(CurStage).SoilCode_Index).S(PI.Walls(1).Stages(CurStage).SoilCode_Case).F_QskinNailsTests
             Else
-                s2 = "Soil Code: " & SoilCodeDefaults.Columns(PI.Walls(1).S(CurStage).SoilCode_Index).S(PI.Walls(1).S(CurStage).SoilCode_Case).F_QskinNails
+                s2 = "Soil Code: " & SoilCodeDefaults.Columns(PI.Walls(1).Stages(CurStage).SoilCode_Index).S(PI.Walls(1).Stages(CurStage).SoilCode_Case).F_QskinNails
             End If
             s1 = s1 & s2 & vbCrLf
         End If
@@ -170,8 +170,8 @@ Partial Module SlopeStability2
 
         Dim nst As Integer = C.GetNumberOfStages
         For i = 1 To nst
-            C.Walls(1).S(i).SlopeSurfacesStored = False
-            C.Walls(1).S(i).SlopeSurfaces = Nothing
+            C.Walls(1).Stages(i).SlopeSurfacesStored = False
+            C.Walls(1).Stages(i).SlopeSurfaces = Nothing
         Next
 
     End Sub
@@ -182,14 +182,14 @@ Partial Module SlopeStability2
         Dim CC As New SoilCodeDefaults.SoilCodeCase
         SoilCodeDefaults.Set_SoilCodeCase(CC, 9, True)
 
-        If C.Walls(1).S(1).UseMultipleCodes Then
+        If C.Walls(1).Stages(1).UseMultipleCodes Then
             CC = SoilCodeDefaults.ColumnList(i).S(1).Clone
             UseSelectedCodeCase = False
         ElseIf SLOPE.UseCustomSoilCode Then
             CC = SoilCodeDefaults.Columns(SLOPE.SoilCode_Index).S(SLOPE.SoilCode_Case).Clone
             UseSelectedCodeCase = False
-        ElseIf C.Walls(1).S(CurStage).SoilCode_Use Then
-            CC = SoilCodeDefaults.Columns(C.Walls(1).S(CurStage).SoilCode_Index).S(C.Walls(1).S(CurStage).SoilCode_Case)
+        ElseIf C.Walls(1).Stages(CurStage).SoilCode_Use Then
+            CC = SoilCodeDefaults.Columns(C.Walls(1).Stages(CurStage).SoilCode_Index).S(C.Walls(1).Stages(CurStage).SoilCode_Case)
             UseSelectedCodeCase = False
         End If
 
@@ -201,11 +201,11 @@ Partial Module SlopeStability2
 
         For i = 1 To GeoS.GetNumberOfStages
             str = str & "Stage " & i & "|" & vbCrLf
-            Dim n As Integer = GeoS.Walls(1).S(i).CustomSlopeSurfaces.Count - 1
+            Dim n As Integer = GeoS.Walls(1).Stages(i).CustomSlopeSurfaces.Count - 1
             str = str & n & "|" & vbCrLf
             If n < 1 Then Continue For
             For j = 1 To n
-                Dim s As String = GeoS.Walls(1).S(i).CustomSlopeSurfaces(j).ToString(F, Version)
+                Dim s As String = GeoS.Walls(1).Stages(i).CustomSlopeSurfaces(j).ToString(F, Version)
                 str = str & s
             Next
         Next
@@ -223,7 +223,7 @@ Partial Module SlopeStability2
         Dim x As Integer
         Dim str As String
         Dim n As Integer = g.GetNumberOfStages
-        g.Walls(1).S(i).CustomSlopeSurfaces.Clear()
+        g.Walls(1).Stages(i).CustomSlopeSurfaces.Clear()
         If ver <= 3.238 Then Exit Sub
         'Comment
         x = A.IndexOf("|", k) : str = A.Substring(k, x - k) : k += str.Length + 3
@@ -233,8 +233,8 @@ Partial Module SlopeStability2
             x = A.IndexOf("|", k) : str = A.Substring(k, x - k) : j = CInt(str) : k += str.Length + 3
             If j >= 1 Then
                 For l = 1 To j
-                    g.Walls(1).S(i).CustomSlopeSurfaces.Add(New SurfaceLineModule.SurfaceLine)
-                    g.Walls(1).S(i).CustomSlopeSurfaces(l).FromString(A, DecimalSeparator, k, ver)
+                    g.Walls(1).Stages(i).CustomSlopeSurfaces.Add(New SurfaceLineModule.SurfaceLine)
+                    g.Walls(1).Stages(i).CustomSlopeSurfaces(l).FromString(A, DecimalSeparator, k, ver)
                 Next
             End If
         Next

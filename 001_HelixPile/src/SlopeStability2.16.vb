@@ -303,26 +303,26 @@ Partial Friend Module SlopeStability2
             Dim SlopeMinY As Double
 
             Call UnitConversions.Update_TXTbox(GUI_Result, "Calculating sliding stability...")
-            If aSPS.Walls(0).S(ai).MainSurfaceLine Is Nothing Then
-                aSPS.Walls(0).S(ai).cv = False
-            ElseIf aSPS.Walls(0).S(ai).MainSurfaceLine.Points Is Nothing Then
-                aSPS.Walls(0).S(ai).cv = False
-            ElseIf aSPS.Walls(0).S(ai).MainSurfaceLine.Points.GetUpperBound(0) < 0 Then
-                aSPS.Walls(0).S(ai).cv = False
+            If aSPS.Walls(0).Stages(ai).MainSurfaceLine Is Nothing Then
+                aSPS.Walls(0).Stages(ai).cv = False
+            ElseIf aSPS.Walls(0).Stages(ai).MainSurfaceLine.Points Is Nothing Then
+                aSPS.Walls(0).Stages(ai).cv = False
+            ElseIf aSPS.Walls(0).Stages(ai).MainSurfaceLine.Points.GetUpperBound(0) < 0 Then
+                aSPS.Walls(0).Stages(ai).cv = False
             End If
 
             If IsSegExists = 0 Then
                 IsSegExists = -1
                 If aSPS.UseRightWall = False Then
                     '...no right retaining wall defined
-                    If aSPS.Walls(0).S(ai).LeftSurface(0).Y < aSPS.Walls(0).S(ai).RightSurface(aSPS.Walls(0).S(ai).RightSurface.GetUpperBound(0)).Y Then
+                    If aSPS.Walls(0).Stages(ai).LeftSurface(0).Y < aSPS.Walls(0).Stages(ai).RightSurface(aSPS.Walls(0).Stages(ai).RightSurface.GetUpperBound(0)).Y Then
                         IsSegExists = 1
                     Else
-                        IsSegExists = SoilSpringSetup.DrivingSide(ai, aSPS.Walls(0).b, aSPS.Walls(0).S(ai), aSPS.Walls(0).S(ai), aSPS.Water(0, waterIndex), aGW, aSPS.ProjectInfo.UnitSystem, aSoil, aConc, aSPS, 0, False, aSPS.Walls(ST).MyWall, oWall)
+                        IsSegExists = SoilSpringSetup.DrivingSide(ai, aSPS.Walls(0).Settings, aSPS.Walls(0).Stages(ai), aSPS.Walls(0).Stages(ai), aSPS.Water(0, waterIndex), aGW, aSPS.ProjectInfo.UnitSystem, aSoil, aConc, aSPS, 0, False, aSPS.Walls(ST).MyWall, oWall)
                     End If
                 Else
                     '...right retaining wall defined.
-                    If aSPS.Walls(0).S(ai).LeftSurface(0).Y < aSPS.Walls(1).S(ai).RightSurface(aSPS.Walls(1).S(ai).RightSurface.GetUpperBound(0)).Y Then
+                    If aSPS.Walls(0).Stages(ai).LeftSurface(0).Y < aSPS.Walls(1).Stages(ai).RightSurface(aSPS.Walls(1).Stages(ai).RightSurface.GetUpperBound(0)).Y Then
                         IsSegExists = 1
                     End If
                 End If
@@ -374,12 +374,12 @@ Partial Friend Module SlopeStability2
 
             End If
 
-            If aSPS.Walls(0).S(ai).co Then
+            If aSPS.Walls(0).Stages(ai).co Then
 
                 Dim satisfy_stagecode As String
 
                 Dim FSsugg_Min As Double = Return_MinSuggestedFS(aSPS, aSettings, aConc, GUI_showgrapics, ai, satisfy_stagecode, "")
-                aSPS.Walls(0).S(ai).FSslopeMinSuggested = FSsugg_Min
+                aSPS.Walls(0).Stages(ai).FSslopeMinSuggested = FSsugg_Min
 
                 GenerateNailStressChecks(aSPS.SoilNails, ai, aSPS, aConc, ShowReport, GUI_showgrapics, aSettings, oCrack)
                 GenerateSliceBaseStresses(SS.Slices, SS.FactorOfSafety)

@@ -103,7 +103,7 @@ Partial Friend Module SlopeStability2
       If lSlope.IncludePas Then myString &= vbCrLf & "(*) Sweeping for Passive Failure Plane."
       Me.StatusText = myString
 
-      myRESULT.Walls(0).S(iD).co = False
+      myRESULT.Walls(0).Stages(iD).co = False
       lcrFs = BinaryResources.GetDouble(320)
       If doUseSingleCenterRad Then
         iZ = 0
@@ -111,10 +111,10 @@ Partial Friend Module SlopeStability2
       End If
       If lSlope.UseSingleRadius Then pPts = 0
 
-      If myRESULT.Walls(0).S(iD).OptionStoreIntermediateSlopes Then
+      If myRESULT.Walls(0).Stages(iD).OptionStoreIntermediateSlopes Then
         'Floor: used for Sweep Analysis
         iCCR_Max = (iZ + 1) * (iPts + 1) * (pPts + 1) * (nSweep_Act + 1) * (nSweep_Pas + 1) - 1
-        ReDim myRESULT.Walls(0).S(iD).ct(iCCR_Max)
+        ReDim myRESULT.Walls(0).Stages(iD).ct(iCCR_Max)
       End If
 
       ptCount = -1
@@ -133,7 +133,7 @@ Partial Friend Module SlopeStability2
               Case 0
                 R1 = Math.Sqrt((X - myRESULT.Walls(iR).MyWall.X) ^ 2 + (Y - (myRESULT.Walls(iR).MyWall.Top - myRESULT.Walls(iR).MyWall.L - lSlope.Rs_FromBot)) ^ 2)
               Case 1
-                R1 = Math.Sqrt((X - myRESULT.Walls(iR).MyWall.X) ^ 2 + (Y - (myRESULT.Walls(iR).b.RES.EL(myRESULT.Walls(iR).b.RES.bb(iD)) - lSlope.Rs_FromSub)) ^ 2)
+                R1 = Math.Sqrt((X - myRESULT.Walls(iR).MyWall.X) ^ 2 + (Y - (myRESULT.Walls(iR).Settings.RES.EL(myRESULT.Walls(iR).Settings.RES.bb(iD)) - lSlope.Rs_FromSub)) ^ 2)
             End Select
             Select Case lSlope.R_FinType
               Case 0
@@ -164,14 +164,14 @@ Partial Friend Module SlopeStability2
               For inA = 0 To nSweep_Pas
                 If lSlope.Sweep_PasUse And nSweep_Pas > 0 Then A_pas = alpha_sweepPas + 2 * lSlope.Sweep_Pas * inA / nSweep_Pas
 
-                If myRESULT.Walls(0).S(iD).OptionStoreIntermediateSlopes Then
+                If myRESULT.Walls(0).Stages(iD).OptionStoreIntermediateSlopes Then
                   ptCount += 1
-                  myRESULT.Walls(0).S(iD).ct(ptCount) = New SurfaceLineModule.SurfaceLine
-                  myRESULT.Walls(0).S(iD).ct(ptCount).ResetPropertyNamesIndexST(0)
-                  myRESULT.Walls(0).S(iD).ct(ptCount).Property1(0) = BinaryResources.GetDouble(3)
-                  myRESULT.Walls(0).S(iD).ct(ptCount).Property2(0) = X
-                  myRESULT.Walls(0).S(iD).ct(ptCount).Property3(0) = Y
-                  myRESULT.Walls(0).S(iD).ct(ptCount).MyName = "Xc= " & Math.Round(X, 3) & " Yc=" & Math.Round(Y, 3) & " R=" & Math.Round(R, 3)
+                  myRESULT.Walls(0).Stages(iD).ct(ptCount) = New SurfaceLineModule.SurfaceLine
+                  myRESULT.Walls(0).Stages(iD).ct(ptCount).ResetPropertyNamesIndexST(0)
+                  myRESULT.Walls(0).Stages(iD).ct(ptCount).Property1(0) = BinaryResources.GetDouble(3)
+                  myRESULT.Walls(0).Stages(iD).ct(ptCount).Property2(0) = X
+                  myRESULT.Walls(0).Stages(iD).ct(ptCount).Property3(0) = Y
+                  myRESULT.Walls(0).Stages(iD).ct(ptCount).MyName = "Xc= " & Math.Round(X, 3) & " Yc=" & Math.Round(Y, 3) & " R=" & Math.Round(R, 3)
                 End If
 
                 Try
@@ -191,8 +191,8 @@ Partial Friend Module SlopeStability2
                       iStop = iStop
                     End If
                     tmpX = FactorOfSafety
-                    myRESULT.Walls(0).S(iD).co = True
-                    If myRESULT.Walls(0).S(iD).OptionStoreIntermediateSlopes Then Call PassSlicesToTemporarySurface(Me, myRESULT.Walls(0).S(iD).ct(ptCount), tmpX)
+                    myRESULT.Walls(0).Stages(iD).co = True
+                    If myRESULT.Walls(0).Stages(iD).OptionStoreIntermediateSlopes Then Call PassSlicesToTemporarySurface(Me, myRESULT.Walls(0).Stages(iD).ct(ptCount), tmpX)
 
                     Call CallSoilNailMobilization(iD, myRESULT, p_XY_Dir, lDR_SIDE, myBoring, lSweepLines,
                                                   lSlope, iPt, R, iR, iT, xRef, yRef, doPrintAll,
@@ -235,11 +235,11 @@ Partial Friend Module SlopeStability2
         Next
       Next
       tmpX = BinaryResources.GetDouble(252)
-      If myRESULT.Walls(0).S(iD).co Then
+      If myRESULT.Walls(0).Stages(iD).co Then
         For ialX = 0 To iZ
           For jalY = 0 To iPts
             If CS(ialX, jalY).IsSelected AndAlso CS(ialX, jalY).Offset < tmpX Then
-              myRESULT.Walls(0).S(iD).cs = CS(ialX, jalY)
+              myRESULT.Walls(0).Stages(iD).cs = CS(ialX, jalY)
               tmpX = CS(ialX, jalY).Offset
             End If
           Next
@@ -333,7 +333,7 @@ Partial Friend Module SlopeStability2
       ' slope rotation meant for wedge systems at any angle and for circular systems to make sure that the sliding system does not miss a vertical plane
       Dim a_rotated As Double = lSlope.Rotation * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
 
-      myRESULT.Walls(0).S(iD).co = False
+      myRESULT.Walls(0).Stages(iD).co = False
       lcrFs = BinaryResources.GetDouble(320)
 
       lBL_Ndiv = lSlope.BL_Ndiv
@@ -369,7 +369,7 @@ Partial Friend Module SlopeStability2
       CS(ialX, jalY).Y = y1
       CS(ialX, jalY).IsSelected = False
 
-      If myRESULT.Walls(0).S(iD).OptionStoreIntermediateSlopes Then
+      If myRESULT.Walls(0).Stages(iD).OptionStoreIntermediateSlopes Then
         Dim Index As Integer = -1
         For iS1 = 0 To lBL_Ndiv - 1
           For iS2 = iS1 + 1 To lBL_Ndiv
@@ -377,7 +377,7 @@ Partial Friend Module SlopeStability2
           Next
         Next
         Index = (Index + 1) * (nSweep_Act + 1) * (nSweep_Pas + 1) - 1
-        ReDim myRESULT.Walls(0).S(iD).ct(Index)
+        ReDim myRESULT.Walls(0).Stages(iD).ct(Index)
       End If
 
       ptCount = -1
@@ -404,14 +404,14 @@ Partial Friend Module SlopeStability2
               Try
                 tmpCN = HasResult
                 iPt = CS(ialX, jalY)
-                If myRESULT.Walls(0).S(iD).OptionStoreIntermediateSlopes Then
+                If myRESULT.Walls(0).Stages(iD).OptionStoreIntermediateSlopes Then
                   ptCount += 1
-                  myRESULT.Walls(0).S(iD).ct(ptCount) = New SurfaceLineModule.SurfaceLine
-                  myRESULT.Walls(0).S(iD).ct(ptCount).ResetPropertyNamesIndexST(0)
-                  myRESULT.Walls(0).S(iD).ct(ptCount).Property1(0) = BinaryResources.GetDouble(3)
-                  myRESULT.Walls(0).S(iD).ct(ptCount).Property2(0) = X
-                  myRESULT.Walls(0).S(iD).ct(ptCount).Property3(0) = Y
-                  myRESULT.Walls(0).S(iD).ct(ptCount).MyName = "(B1(x,y)=(" & Math.Round(dir1.X, 3) & "," & Math.Round(dir1.Y, 3) & ")) B2(x,y)=(" & Math.Round(dir2.X, 3) & "," & Math.Round(dir2.Y, 3)
+                  myRESULT.Walls(0).Stages(iD).ct(ptCount) = New SurfaceLineModule.SurfaceLine
+                  myRESULT.Walls(0).Stages(iD).ct(ptCount).ResetPropertyNamesIndexST(0)
+                  myRESULT.Walls(0).Stages(iD).ct(ptCount).Property1(0) = BinaryResources.GetDouble(3)
+                  myRESULT.Walls(0).Stages(iD).ct(ptCount).Property2(0) = X
+                  myRESULT.Walls(0).Stages(iD).ct(ptCount).Property3(0) = Y
+                  myRESULT.Walls(0).Stages(iD).ct(ptCount).MyName = "(B1(x,y)=(" & Math.Round(dir1.X, 3) & "," & Math.Round(dir1.Y, 3) & ")) B2(x,y)=(" & Math.Round(dir2.X, 3) & "," & Math.Round(dir2.Y, 3)
                 End If
 
                 Me.StartPoint = dir1
@@ -426,8 +426,8 @@ Partial Friend Module SlopeStability2
                                                   False, lCase, MySL, WP.Walls, WP)
                 If HasResult Then
                   tmpX = FactorOfSafety
-                  myRESULT.Walls(0).S(iD).co = True
-                  If myRESULT.Walls(0).S(iD).OptionStoreIntermediateSlopes Then Call PassSlicesToTemporarySurface(Me, myRESULT.Walls(0).S(iD).ct(ptCount), tmpX)
+                  myRESULT.Walls(0).Stages(iD).co = True
+                  If myRESULT.Walls(0).Stages(iD).OptionStoreIntermediateSlopes Then Call PassSlicesToTemporarySurface(Me, myRESULT.Walls(0).Stages(iD).ct(ptCount), tmpX)
 
                   Call CallSoilNailMobilization(iD, myRESULT, p_XY_Dir, lDR_SIDE, myBoring, lSweepLines,
                                                 lSlope, iPt, R, iR, iT, xRef, yRef, doPrintAll,
@@ -469,11 +469,11 @@ Partial Friend Module SlopeStability2
         Next
       Next
       tmpX = BinaryResources.GetDouble(252)
-      If myRESULT.Walls(0).S(iD).co Then
+      If myRESULT.Walls(0).Stages(iD).co Then
         For ialX = 0 To iZ
           For jalY = 0 To iPts
             If CS(ialX, jalY).IsSelected AndAlso CS(ialX, jalY).Offset < tmpX Then
-              myRESULT.Walls(0).S(iD).cs = CS(ialX, jalY)
+              myRESULT.Walls(0).Stages(iD).cs = CS(ialX, jalY)
               tmpX = CS(ialX, jalY).Offset
             End If
           Next

@@ -67,7 +67,7 @@ Partial Module SlopeStability2
             ReDim notch_geom(NX, NY)
             Dim vNotch As New SlipPoint
             Dim notchValue As Double
-            designSection.Walls(0).S(boreholeIndex).co = False
+            designSection.Walls(0).Stages(boreholeIndex).co = False
 
             Dim P3 As GraphDrawing2.DataPoint = New GraphDrawing2.DataPoint
             Dim P4 As GraphDrawing2.DataPoint = New GraphDrawing2.DataPoint
@@ -115,9 +115,9 @@ Partial Module SlopeStability2
             Dim evaluate_custom_surfaces As Boolean = False
             evaluate_custom_surfaces = ShouldUseSurfaceFollowingMethod(no_slip, no, slope, BinaryResources.GetDouble(373))
 
-            If designSection.Walls(0).S(boreholeIndex).cv Then
+            If designSection.Walls(0).Stages(boreholeIndex).cv Then
 
-                vSurf2 = GenerateSlidingSurfaceFromInitialLine(designSection.Walls(0).S(boreholeIndex).cw, designSection, boreholeIndex, DR_Side)
+                vSurf2 = GenerateSlidingSurfaceFromInitialLine(designSection.Walls(0).Stages(boreholeIndex).cw, designSection, boreholeIndex, DR_Side)
                 If vSurf2 IsNot Nothing Then
                     ok = AnalyzeSlopeStabilityCase(boreholeIndex, designSection, codeSet, DR_Side, SPH, soilLayers, slope, vNotch, notchValue, stage, co, no_slip, no, cancel, P3, P4, a_act, a_pas, vSurf2, point_geometry_invalid, notch_dxt_, notch_dzt_, BinaryResources.GetDouble(9),
                                                notchFlag, XM, middleFlag, True, state_, _UseXDirection, sa.Walls, sa)
@@ -306,7 +306,7 @@ Partial Module SlopeStability2
                         CopySlices(Me, resultAnalysis)
                         CopySoilNailForceToSoilNails(boreholeIndex, Me, designSection)
 
-                        designSection.Walls(0).S(boreholeIndex).co = False
+                        designSection.Walls(0).Stages(boreholeIndex).co = False
                         vSurf2.Copy(vSurf2, vSurf3)
 
 

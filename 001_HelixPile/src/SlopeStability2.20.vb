@@ -28,8 +28,8 @@ Partial Module SlopeStability2
                 Dim gNums, mNums As Integer
                 Dim Msg As String
 
-                If PrjDeepex.Walls(0).S(WallNo).cv Then
-                    PrototypeSurface = GenerateSlidingSurfaceFromInitialLine(PrjDeepex.Walls(0).S(WallNo).cw, PrjDeepex, WallNo, DR_Side)
+                If PrjDeepex.Walls(0).Stages(WallNo).cv Then
+                    PrototypeSurface = GenerateSlidingSurfaceFromInitialLine(PrjDeepex.Walls(0).Stages(WallNo).cw, PrjDeepex, WallNo, DR_Side)
                     If PrototypeSurface IsNot Nothing Then
                         If Me.AnalyzeSlopeStabilityCase(WallNo, PrjDeepex, AnPrj, DR_Side, trP, PTs1, SSA, Kh, ForceTol, OS_ZoneType, TLsecNo, XG, YG, ProgressOK, AuxPoint1, AuxPoint2, AreaAct, AreaPas, PrototypeSurface, InitialSurfaceFound, A_act, A_pas, BinaryResources.GetDouble(9), AuxFlag1, AuxPoint3, AuxFlag2, True, GFG2Far, FullIterationOver, FG2.Walls, FG2) >= 0 AndAlso Me.HasResult = True Then
                             MinSF = Me.FactorOfSafety
@@ -278,7 +278,7 @@ Partial Module SlopeStability2
                     If Me.HasResult = True Then
                         RealSF = Me.FactorOfSafety
 
-                        PrjDeepex.Walls(0).S(TLsecNo).co = True
+                        PrjDeepex.Walls(0).Stages(TLsecNo).co = True
                         CallSoilNailMobilization(TLsecNo, PrjDeepex, AnPrj, DR_Side, trP, PTs1, SSA, Kh, ForceTol, OS_ZoneType, TagBC, XG, YG, ProgressOK, MinBL_PT1, MaxBL_PT2, A_act, A_pas, SL1tmp, InitialSurfaceFound, Start_A, End_A, iEI1, AuxPoint3, AuxFlag2, GF2Far, StopIterations, FG2)
 
                         If Math.Round(RealSF, BinaryResources.GetInt(19)) < Math.Round(NewMinSF, BinaryResources.GetInt(19)) Then

@@ -227,7 +227,7 @@ Partial Friend Module SlopeStability2
                         If Me.HasResult = True Then
 
                             a_SD = Me.FactorOfSafety
-                            b.Walls(BinaryResources.GetInt(1)).S(a).co = (BinaryResources.GetInt(0) <> 0)
+                            b.Walls(BinaryResources.GetInt(1)).Stages(a).co = (BinaryResources.GetInt(0) <> 0)
                             Call CallSoilNailMobilization(a, b, c, d, e, f, g, a_applied_Force, a_DeltaY, h, l, n, o, m, a_ZoneBoundaryPT1, a_ZoneBoundaryPT2, a_A_act, a_A_pas, a_SoilNailAtSlipSurface, p, q, r, a_AddedNailNextAnalysis, a_BestPT, a_OversizeDangerSoilNail, t, u, v)
 
                             If Math.Round(a_SD, BinaryResources.GetInt(19)) < Math.Round(a_SD_previous, BinaryResources.GetInt(19)) Then
@@ -456,7 +456,7 @@ Partial Friend Module SlopeStability2
             Me.CopySlicesTo(a)
 
             Call Me.CopySoilNailForceToSoilNails(b, Me, c)
-            c.Walls(BinaryResources.GetInt(1)).S(b).co = Me.HasResult
+            c.Walls(BinaryResources.GetInt(1)).Stages(b).co = Me.HasResult
 
 
             Dim VedenjeTla_D As Double
@@ -469,11 +469,11 @@ Partial Friend Module SlopeStability2
 
             Select Case Me.DR_Side
                 Case -1
-                    c.Walls(BinaryResources.GetInt(1)).S(b).cs.X = Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - (-Me.Slices(BinaryResources.GetInt(1)).LeftX))
-                    c.Walls(BinaryResources.GetInt(1)).S(b).cs.Y = Math.Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightHead, Me.Slices(BinaryResources.GetInt(1)).LeftHead) + VedenjeTla_D
+                    c.Walls(BinaryResources.GetInt(1)).Stages(b).cs.X = Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - (-Me.Slices(BinaryResources.GetInt(1)).LeftX))
+                    c.Walls(BinaryResources.GetInt(1)).Stages(b).cs.Y = Math.Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightHead, Me.Slices(BinaryResources.GetInt(1)).LeftHead) + VedenjeTla_D
                 Case BinaryResources.GetInt(0)
-                    c.Walls(BinaryResources.GetInt(1)).S(b).cs.X = Me.Slices(BinaryResources.GetInt(1)).LeftX + BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - (-Me.Slices(BinaryResources.GetInt(1)).LeftX))
-                    c.Walls(BinaryResources.GetInt(1)).S(b).cs.Y = Math.Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightHead, Me.Slices(BinaryResources.GetInt(1)).LeftHead) + VedenjeTla_D
+                    c.Walls(BinaryResources.GetInt(1)).Stages(b).cs.X = Me.Slices(BinaryResources.GetInt(1)).LeftX + BinaryResources.GetDouble(1) * (Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX - (-Me.Slices(BinaryResources.GetInt(1)).LeftX))
+                    c.Walls(BinaryResources.GetInt(1)).Stages(b).cs.Y = Math.Max(Me.Slices(Me.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightHead, Me.Slices(BinaryResources.GetInt(1)).LeftHead) + VedenjeTla_D
             End Select
 
 
@@ -599,20 +599,20 @@ Partial Friend Module SlopeStability2
 
             If d.HasResult = True Then
 
-                If a.Walls(BinaryResources.GetInt(1)).S(b).co = True Then
+                If a.Walls(BinaryResources.GetInt(1)).Stages(b).co = True Then
 
-                    a.Walls(BinaryResources.GetInt(1)).S(b).cs.Offset = d.FactorOfSafety
-                    a.Walls(BinaryResources.GetInt(1)).S(b).cs.IsSelected = (BinaryResources.GetInt(0) <> 0)
+                    a.Walls(BinaryResources.GetInt(1)).Stages(b).cs.Offset = d.FactorOfSafety
+                    a.Walls(BinaryResources.GetInt(1)).Stages(b).cs.IsSelected = (BinaryResources.GetInt(0) <> 0)
 
-                    a.Walls(BinaryResources.GetInt(1)).S(b).cs.X = c.CenterX
+                    a.Walls(BinaryResources.GetInt(1)).Stages(b).cs.X = c.CenterX
 
-                    a.Walls(BinaryResources.GetInt(1)).S(b).cs.Y = c.CenterY
-                    a.Walls(BinaryResources.GetInt(1)).S(b).cr = CType(d.MemberwiseClone(), SlopeAnalysis)
+                    a.Walls(BinaryResources.GetInt(1)).Stages(b).cs.Y = c.CenterY
+                    a.Walls(BinaryResources.GetInt(1)).Stages(b).cr = CType(d.MemberwiseClone(), SlopeAnalysis)
 
                     If Not d.Slices Is Nothing Then
                         If d.Slices.GetUpperBound(BinaryResources.GetInt(1)) > BinaryResources.GetInt(1) Then
-                            a.Walls(BinaryResources.GetInt(1)).S(b).cs.X = BinaryResources.GetDouble(17) * (d.Slices(BinaryResources.GetInt(1)).LeftX + d.Slices(d.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX)
-                            a.Walls(BinaryResources.GetInt(1)).S(b).cs.Y = BinaryResources.GetDouble(17) * (Math.Max(a.Walls(BinaryResources.GetInt(1)).S(b).GetSurfaceELleft(), a.Walls(BinaryResources.GetInt(1)).S(b).GetSurfaceELright()) + a.ProjectInfo.Top)
+                            a.Walls(BinaryResources.GetInt(1)).Stages(b).cs.X = BinaryResources.GetDouble(17) * (d.Slices(BinaryResources.GetInt(1)).LeftX + d.Slices(d.Slices.GetUpperBound(BinaryResources.GetInt(1))).RightX)
+                            a.Walls(BinaryResources.GetInt(1)).Stages(b).cs.Y = BinaryResources.GetDouble(17) * (Math.Max(a.Walls(BinaryResources.GetInt(1)).Stages(b).GetSurfaceELleft(), a.Walls(BinaryResources.GetInt(1)).Stages(b).GetSurfaceELright()) + a.ProjectInfo.Top)
 
                         End If
                     End If
@@ -620,7 +620,7 @@ Partial Friend Module SlopeStability2
                 End If
 
             Else
-                a.Walls(BinaryResources.GetInt(1)).S(b).co = (BinaryResources.GetInt(1) <> 0)
+                a.Walls(BinaryResources.GetInt(1)).Stages(b).co = (BinaryResources.GetInt(1) <> 0)
 
             End If
 

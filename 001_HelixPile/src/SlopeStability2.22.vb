@@ -75,7 +75,7 @@ Partial Module SlopeStability2
 
                 slope_angle = SL.Rotation * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
 
-                DS.Walls(BinaryResources.GetInt(1)).S(Index).NailForcesCopied = CBool(BinaryResources.GetInt(1))
+                DS.Walls(BinaryResources.GetInt(1)).Stages(Index).NailForcesCopied = CBool(BinaryResources.GetInt(1))
 
                 Dim nod As Int32 = Math.Max(SL.BL_Ndiv, BinaryResources.GetInt(1))
                 Dim A2 As New GraphDrawing2.DataPoint
@@ -121,9 +121,9 @@ Partial Module SlopeStability2
 
                 sa = ShouldUseSurfaceFollowingMethod(Strengths, Weights, SL, BinaryResources.GetDouble(373))
 
-                If DS.Walls(BinaryResources.GetInt(1)).S(Index).UseInitialSearch Then
+                If DS.Walls(BinaryResources.GetInt(1)).Stages(Index).UseInitialSearch Then
                     'ADD AT LEAST 1 SLIDE FROM THE POLYLINE
-                    ctx.GroundSurface = GenerateSlidingSurfaceFromInitialLine(DS.Walls(BinaryResources.GetInt(1)).S(Index).InitialLine, DS, Index, Side)
+                    ctx.GroundSurface = GenerateSlidingSurfaceFromInitialLine(DS.Walls(BinaryResources.GetInt(1)).Stages(Index).InitialLine, DS, Index, Side)
                     If ctx.GroundSurface IsNot Nothing Then
                         Result = AnalyzeSlopeStabilityCase(Index, DS, Codes, Side, vGp, Layer, SL, pivotPoint, dist, Windex, GroupNo, Strengths, Weights, Co, A2, A3, A_act, A_pas, ctx.GroundSurface, UseFlag, MinFactor, MaxFactor, BinaryResources.GetDouble(9), lockFlag, ptoriginal, auxFlag, CBool(BinaryResources.GetInt(0)), Logger, Reverse_Curvature_Rule, ProjectSettings.Walls, ProjectSettings)
                         If Result < BinaryResources.GetInt(1) Then Result = Result
@@ -330,7 +330,7 @@ Partial Module SlopeStability2
 
                         ctx.LeftSlipData.CopySoilNailForceToSoilNails(Index, Me, DS)
 
-                        DS.Walls(BinaryResources.GetInt(1)).S(Index).NailForcesCopied = CBool(BinaryResources.GetInt(0))
+                        DS.Walls(BinaryResources.GetInt(1)).Stages(Index).NailForcesCopied = CBool(BinaryResources.GetInt(0))
 
                         ctx.GroundSurface.Copy(ctx.GroundSurface, ctx.WaterSurface)
                     End If

@@ -161,7 +161,7 @@ Partial Friend Module SlopeStability2
             ' Slices must exist before the wave pressures, the height check and Qy_Slice, since
             ' all of them work on Me.Slices.
             SetSlices(stageIndex, side, section, boringData, soilLayers, searchSettings, slip, slipRadius, sliceCount, codeSet, Me.IsCircular, groundX, groundY, useSupports, leftPoint, rightPoint, leftSideForce, biasValue, surface, detailed, BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(9), trimSlices, fullSlices, project, BinaryResources.GetInt(0) <> 0)
-            If searchSettings.UseWavePressuresOnSurface AndAlso section.Walls(BinaryResources.GetInt(1)).S(stageIndex).WaveSettings.DesignMethod > BinaryResources.GetInt(1) Then
+            If searchSettings.UseWavePressuresOnSurface AndAlso section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).WaveSettings.DesignMethod > BinaryResources.GetInt(1) Then
                 ApplyWavePressuresOnSliceSurface(section, stageIndex, searchSettings)
             End If
             ' A negative slice height only flags the status. The analysis still runs to the end,
@@ -174,7 +174,7 @@ Partial Friend Module SlopeStability2
             ' resisting terms are summed into BaseLength.
             If Me.BackwardEi Then
                 Me.ExternalLoad = MQX_Loads(section, stageIndex, codeCase, Me, slip, codeCaseFlag, BinaryResources.GetInt(1), BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(9), loadX, loadZ, project)
-                If section.Walls(BinaryResources.GetInt(1)).S(stageIndex).EQ_Use Then
+                If section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).EQ_Use Then
                     Me.BaseElevation = M_seismic_AX(Me, slip.Y, BinaryResources.GetInt(0) <> 0, side) * codeCase.Cases(BinaryResources.GetInt(1)).F_EQ
                 End If
                 Me.Cohesion = Me.ExternalLoad + Me.BaseElevation
@@ -193,7 +193,7 @@ Partial Friend Module SlopeStability2
                 ' nailFactor passed into its own call, so it is not multiplied again.
                 Me.BaseLength += reinforcementForce * reinforcementFactor
                 ' Runs after every resisting term has been placed on this instance.
-                MomentForces_VerticalEndSoilForces(searchSettings, section.Walls(BinaryResources.GetInt(1)).S(stageIndex), stageIndex, Me, section.Water(BinaryResources.GetInt(1), stageIndex), boringData, section.Walls(BinaryResources.GetInt(1)).MyWall, soilLayers, codeSet, section, useSupports, detailed, slip, section.Walls(BinaryResources.GetInt(1)).b, project)
+                MomentForces_VerticalEndSoilForces(searchSettings, section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex), stageIndex, Me, section.Water(BinaryResources.GetInt(1), stageIndex), boringData, section.Walls(BinaryResources.GetInt(1)).MyWall, soilLayers, codeSet, section, useSupports, detailed, slip, section.Walls(BinaryResources.GetInt(1)).Settings, project)
             End If
             Select Case searchSettings.Type
                 Case 0
@@ -226,7 +226,7 @@ Partial Friend Module SlopeStability2
                     MP_LoadsAddQX_MFX(stageIndex, side, section.LineLoads, section.Surcharges, Me.Slices, section, codeCase, codeCaseFlag, BinaryResources.GetInt(1), slip, loadX, loadZ, project.Footings, project)
                     ' And evaluates both sides, so the wall stage lookup runs even when
                     ' UseWavePressures is off.
-                    If searchSettings.UseWavePressures And section.Walls(BinaryResources.GetInt(1)).S(stageIndex).WaveSettings.DesignMethod > BinaryResources.GetInt(1) Then
+                    If searchSettings.UseWavePressures And section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).WaveSettings.DesignMethod > BinaryResources.GetInt(1) Then
                         MP_WavePressureQx_MFX(stageIndex, Me.Slices, side, section)
                     End If
                     ReduceSliceBaseParametersForCombinationFS_RES(Me.Slices, section, stageIndex, codeSet, codeCaseFlag, codeCase)
@@ -346,7 +346,7 @@ Partial Friend Module SlopeStability2
                 section.FootingResults.b.Clear()
                 For stage As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages() Step BinaryResources.GetInt(0)
                     ' Stages with hx off are skipped.
-                    If section.Walls(BinaryResources.GetInt(1)).S(stage).hx Then
+                    If section.Walls(BinaryResources.GetInt(1)).Stages(stage).hx Then
                         AnalyzeSlopeStabilityMobilizationMSE_LBASE(section, boringData, soilLayers, project, codeSet, caseIndex, stage)
                     End If
                 Next

@@ -21,9 +21,9 @@ Partial Module SlopeStability2
                 ' with the footing results.
                 Dim stagePlan As New StagePlanning.Stage With {.MyN = stage}
                 Dim caseNo As Integer = codeCase
-                Dim loadDistance As Double = section.Walls(BinaryResources.GetInt(1)).S(stage).LoadDistance
+                Dim loadDistance As Double = section.Walls(BinaryResources.GetInt(1)).Stages(stage).LoadDistance
                 Dim lastIndex As Integer = supportList.Count - BinaryResources.GetInt(0)
-                Dim side As Integer = section.Walls(section.Supports2(supportList(lastIndex)).WallIndex).S(stage).DR_Side
+                Dim side As Integer = section.Walls(section.Supports2(supportList(lastIndex)).WallIndex).Stages(stage).DR_Side
 
                 ' This instance is used only to obtain the two limit elevations. Its CenterY field
                 ' serves as the upper limit.
@@ -44,8 +44,8 @@ Partial Module SlopeStability2
                 Dim lastSupport As Integer = supportList.Count - BinaryResources.GetInt(0)
                 Dim leftX As Double = section.Supports2(supportList(BinaryResources.GetInt(1))).BaseOffset
                 Dim rightX As Double = leftX
-                Dim wallTop As Double = section.Walls(section.Supports2(supportList(BinaryResources.GetInt(1))).WallIndex).S(stage).WallTopActive
-                Dim wallBottom As Double = section.Walls(section.Supports2(supportList(lastSupport)).WallIndex).S(stage).WallBottomActive
+                Dim wallTop As Double = section.Walls(section.Supports2(supportList(BinaryResources.GetInt(1))).WallIndex).Stages(stage).WallTopActive
+                Dim wallBottom As Double = section.Walls(section.Supports2(supportList(lastSupport)).WallIndex).Stages(stage).WallBottomActive
 
                 ' The range covers both the base offset and the far end point of every support, so
                 ' the scan reaches past the full reinforcement length.
@@ -83,7 +83,7 @@ Partial Module SlopeStability2
                 search.UseUserSurface = BinaryResources.GetInt(1) <> 0
                 search.UseRadiiPoints = BinaryResources.GetInt(1) <> 0
 
-                Dim useMidpoint As Boolean = section.Walls(BinaryResources.GetInt(1)).S(stage).hz
+                Dim useMidpoint As Boolean = section.Walls(BinaryResources.GetInt(1)).Stages(stage).hz
 
                 ' Each exit point is tried with every factor, giving circles of different
                 ' curvature through the same two end points.
@@ -94,7 +94,7 @@ Partial Module SlopeStability2
 
                 For supportPos As Integer = BinaryResources.GetInt(1) To lastSupport Step BinaryResources.GetInt(0)
                     Dim support As SoilReinforcement.Support = section.Supports2(supportList(supportPos))
-                    Dim baseY As Double = section.Walls(support.WallIndex).S(stage).WallBottomActive
+                    Dim baseY As Double = section.Walls(support.WallIndex).Stages(stage).WallBottomActive
                     Dim baseX As Double = support.BaseOffset
                     Dim wallIndex As Integer = support.WallIndex
                     ' Except at the last level, the base point moves to the next support just
@@ -119,14 +119,14 @@ Partial Module SlopeStability2
                     Dim startX As Double = baseX + offset
                     Dim depth As Double
                     If side <= BinaryResources.GetInt(1) Then
-                        depth = section.Walls(wallIndex).S(stage).GetSurfaceELleft() - baseY
+                        depth = section.Walls(wallIndex).Stages(stage).GetSurfaceELleft() - baseY
                         ' The first exit point lies outside the ground point at the wall, further
                         ' out for deeper base points. Deeper bases therefore start their scan
                         ' farther away.
-                        startX = section.Walls(wallIndex).S(stage).GetSurfaceELleftX() - offset - depth * BinaryResources.GetDouble(16)
+                        startX = section.Walls(wallIndex).Stages(stage).GetSurfaceELleftX() - offset - depth * BinaryResources.GetDouble(16)
                     Else
-                        depth = section.Walls(wallIndex).S(stage).RightSurface(BinaryResources.GetInt(1)).Y - baseY
-                        startX = section.Walls(wallIndex).S(stage).RightSurface(BinaryResources.GetInt(1)).X + offset + depth * BinaryResources.GetDouble(16)
+                        depth = section.Walls(wallIndex).Stages(stage).RightSurface(BinaryResources.GetInt(1)).Y - baseY
+                        startX = section.Walls(wallIndex).Stages(stage).RightSurface(BinaryResources.GetInt(1)).X + offset + depth * BinaryResources.GetDouble(16)
                     End If
 
                     ' The sign of the step follows side, so the scan moves away from the wall on
@@ -257,7 +257,7 @@ Partial Module SlopeStability2
 
             If Me.BackwardEi Then
                 Me.ExternalLoad = MQX_Loads(section, stage, caseCodes, Me, center, codeFlag, BinaryResources.GetInt(1), BinaryResources.GetInt(1) <> 0, BinaryResources.GetDouble(9), limitLow, limitHigh, project)
-                If section.Walls(BinaryResources.GetInt(1)).S(stage).EQ_Use Then
+                If section.Walls(BinaryResources.GetInt(1)).Stages(stage).EQ_Use Then
                     Me.BaseElevation = M_seismic_AX(Me, center.Y, BinaryResources.GetInt(0) <> 0, side) * caseCodes.Cases(BinaryResources.GetInt(1)).F_EQ
                 End If
                 ' Without seismic use, BaseElevation keeps its earlier value, which is 0 in a
@@ -279,7 +279,7 @@ Partial Module SlopeStability2
                 ' Only the reinforcement moment is scaled by nailMultiplier.
                 Me.BaseLength += reinforcementMoment * nailMultiplier
 
-                MomentForces_VerticalEndSoilForces(search, section.Walls(BinaryResources.GetInt(1)).S(stage), stage, Me, section.Water(BinaryResources.GetInt(1), stage), boring, section.Walls(BinaryResources.GetInt(1)).MyWall, soilLayers, codeSet, section, useCustomLineMode, includeSupports, center, section.Walls(BinaryResources.GetInt(1)).b, project)
+                MomentForces_VerticalEndSoilForces(search, section.Walls(BinaryResources.GetInt(1)).Stages(stage), stage, Me, section.Water(BinaryResources.GetInt(1), stage), boring, section.Walls(BinaryResources.GetInt(1)).MyWall, soilLayers, codeSet, section, useCustomLineMode, includeSupports, center, section.Walls(BinaryResources.GetInt(1)).Settings, project)
             End If
 
             ' The water moment on the first slice is added to the driving side. It uses the factor
@@ -347,7 +347,7 @@ Partial Module SlopeStability2
                         Dim leverSum As Double = BinaryResources.GetDouble(8)
                         Dim distanceOffset As Double = BinaryResources.GetDouble(9)
 
-                        Select Case section.Walls(BinaryResources.GetInt(1)).S(stage).ia
+                        Select Case section.Walls(BinaryResources.GetInt(1)).Stages(stage).ia
                             Case 0
                                 For Each supportIndex As Integer In activeSupports
                                     ' The lever arm is the vertical distance from the circle

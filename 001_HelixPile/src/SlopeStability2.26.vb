@@ -11,14 +11,14 @@ Partial Module SlopeStability2
             Dim stadirv As Integer
             Dim j As Integer, ih As Integer
             boo1 = objA.Supports(BinaryResources.GetInt(1)).UseCustomSoilCode
-            If objA.Walls(BinaryResources.GetInt(1)).S(i).g Then 'start slope analysis
+            If objA.Walls(BinaryResources.GetInt(1)).Stages(i).g Then 'start slope analysis
                 If UnitConversions.ShowHeader Then
                     For iht = BinaryResources.GetInt(1) To CInt(aNewSoilMaterial.Sleeves.Count - BinaryResources.GetInt(0))
                         List1.Add(New EarthPressure.SoilLayer2(BinaryResources.GetInt(1)))
                         aNewSoilMaterial.Sleeves(iht).CopyTo(List1(iht), BinaryResources.GetInt(1), BinaryResources.GetInt(1))
                     Next
                     stadirv = i
-                    If objA.Walls(BinaryResources.GetInt(1)).S(i).g Then
+                    If objA.Walls(BinaryResources.GetInt(1)).Stages(i).g Then
                         Dim Idx1 = StageOperations.StageSetting.GetObjectIndexFromStageNumber(objA.Anchorages, i)
                         Dim V As SlopeSearchSettings
                         If Idx1 < BinaryResources.GetInt(1) Then
@@ -28,28 +28,28 @@ Partial Module SlopeStability2
                         End If
                         boo1 = V.UseCustomSoilCode
                         If UnitConversions.ShowHeader Then 'driving side conversion
-                            Me.DR_Side = SoilSpringSetup.DrivingSide(stadirv, objA.Walls(BinaryResources.GetInt(1)).b, objA.Walls(BinaryResources.GetInt(1)).S(i), objA.Walls(BinaryResources.GetInt(1)).S(i), objA.Water(BinaryResources.GetInt(1), i), aNewSoilMaterial.Borings(objA.BoringIndex), objA.ProjectInfo.UnitSystem, List1, C, objA, BinaryResources.GetInt(1), objA.UseCustomLineMode, objA.Walls(BinaryResources.GetInt(1)).MyWall, aNewSoilMaterial)
+                            Me.DR_Side = SoilSpringSetup.DrivingSide(stadirv, objA.Walls(BinaryResources.GetInt(1)).Settings, objA.Walls(BinaryResources.GetInt(1)).Stages(i), objA.Walls(BinaryResources.GetInt(1)).Stages(i), objA.Water(BinaryResources.GetInt(1), i), aNewSoilMaterial.Borings(objA.BoringIndex), objA.ProjectInfo.UnitSystem, List1, C, objA, BinaryResources.GetInt(1), objA.UseCustomLineMode, objA.Walls(BinaryResources.GetInt(1)).MyWall, aNewSoilMaterial)
                             Try
                                 'making sure Driving-side (i.e. the critical side)
                                 If Me.DR_Side = BinaryResources.GetInt(1) And objA.UseRightWall Then
-                                    Me.DR_Side = SoilSpringSetup.DrivingSide(stadirv, objA.Walls(BinaryResources.GetInt(0)).b, objA.Walls(BinaryResources.GetInt(0)).S(i), objA.Walls(BinaryResources.GetInt(0)).S(i), objA.Water(BinaryResources.GetInt(0), i), aNewSoilMaterial.Borings(objA.BoringIndex), objA.ProjectInfo.UnitSystem, List1, C, objA, BinaryResources.GetInt(0), objA.UseCustomLineMode, objA.Walls(BinaryResources.GetInt(0)).MyWall, aNewSoilMaterial)
+                                    Me.DR_Side = SoilSpringSetup.DrivingSide(stadirv, objA.Walls(BinaryResources.GetInt(0)).Settings, objA.Walls(BinaryResources.GetInt(0)).Stages(i), objA.Walls(BinaryResources.GetInt(0)).Stages(i), objA.Water(BinaryResources.GetInt(0), i), aNewSoilMaterial.Borings(objA.BoringIndex), objA.ProjectInfo.UnitSystem, List1, C, objA, BinaryResources.GetInt(0), objA.UseCustomLineMode, objA.Walls(BinaryResources.GetInt(0)).MyWall, aNewSoilMaterial)
                                 End If
                                 'end of making sure Driving-side (i.e. the critical side)
-                                objA.Walls(BinaryResources.GetInt(1)).S(i).SoilProfileData = New SlopeAnalysis
-                                objA.Walls(BinaryResources.GetInt(1)).S(i).FSslopeMinSuggested = BinaryResources.GetDouble(3)
-                                If objA.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).UseMultipleCodes Then
+                                objA.Walls(BinaryResources.GetInt(1)).Stages(i).SoilProfileData = New SlopeAnalysis
+                                objA.Walls(BinaryResources.GetInt(1)).Stages(i).FSslopeMinSuggested = BinaryResources.GetDouble(3)
+                                If objA.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UseMultipleCodes Then
                                     j = BinaryResources.GetInt(1)
-                                    For ih = BinaryResources.GetInt(1) To CInt(objA.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).MultCode.Count - BinaryResources.GetInt(0))
-                                        If objA.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).Mult_Codes(ih) = True Then
-                                            j = objA.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).MultCode(ih).nqv
+                                    For ih = BinaryResources.GetInt(1) To CInt(objA.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode.Count - BinaryResources.GetInt(0))
+                                        If objA.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).Mult_Codes(ih) = True Then
+                                            j = objA.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode(ih).nqv
                                             objA.Return_TempUserCode(i, j, C)
                                             Exit For
                                         End If
                                     Next
                                 End If
-                                B.AnalyzeSlopeStability(i, objA, C, DR_Side, aNewSoilMaterial.Borings(objA.BoringIndex), List1, V, BinaryResources.GetInt(1), objA.Walls(BinaryResources.GetInt(1)).S(i).SurfaceBoundaries, objA.Walls(BinaryResources.GetInt(1)).S(i).SoilProfileData, Tbx, BinaryResources.GetInt(1), objA.UseCustomLineMode, boo1, FormMainNew, xSlopeSoilProperties, ReverseX, aNewSoilMaterial)
+                                B.AnalyzeSlopeStability(i, objA, C, DR_Side, aNewSoilMaterial.Borings(objA.BoringIndex), List1, V, BinaryResources.GetInt(1), objA.Walls(BinaryResources.GetInt(1)).Stages(i).SurfaceBoundaries, objA.Walls(BinaryResources.GetInt(1)).Stages(i).SoilProfileData, Tbx, BinaryResources.GetInt(1), objA.UseCustomLineMode, boo1, FormMainNew, xSlopeSoilProperties, ReverseX, aNewSoilMaterial)
                             Catch ex As Exception
-                                objA.Walls(BinaryResources.GetInt(1)).S(i).co = BinaryResources.GetInt(1)
+                                objA.Walls(BinaryResources.GetInt(1)).Stages(i).co = BinaryResources.GetInt(1)
                             End Try
                         Else
                             If UnitConversions.StageCount = BinaryResources.GetInt(0) Then

@@ -55,7 +55,7 @@ Partial Module SlopeStability2
             If section.SoilZones.Count > 0 Then
                 allowVertical = True
             End If
-            If section.Walls(0).S(stageIndex).WaterData.f = True Then
+            If section.Walls(0).Stages(stageIndex).WaterData.f = True Then
                 allowVertical = True
             End If
             ' Modes -1 and 1 fix the side. Mode 2 compares the end elevations, but only when there
@@ -165,9 +165,9 @@ Partial Module SlopeStability2
                     ' A drivingSide of 0 is treated like -1, so the water-filled crack goes on
                     ' slice 0; otherwise it goes on the end slice.
                     If drivingSide <= 0 Then
-                        Slices(0).SetTensionSlice(-1, True, section.Walls(0).c, section.ProjectInfo)
+                        Slices(0).SetTensionSlice(-1, True, section.Walls(0).GroundWater, section.ProjectInfo)
                     Else
-                        Slices(lastIndex).SetTensionSlice(1, True, section.Walls(0).c, section.ProjectInfo)
+                        Slices(lastIndex).SetTensionSlice(1, True, section.Walls(0).GroundWater, section.ProjectInfo)
                     End If
                 End If
 
@@ -206,7 +206,7 @@ Partial Module SlopeStability2
                 If section.BaseWallIsActive(wallIndex, stageIndex) Then
                     If section.Walls(wallIndex).MyWall.WallType() <> BinaryResources.GetInt(18) Then
                         Dim wallX As Double = section.Walls(wallIndex).MyWall.X
-                        Dim surfaceX As Double = section.Walls(wallIndex).S(stageIndex).RightSurface(0).X
+                        Dim surfaceX As Double = section.Walls(wallIndex).Stages(stageIndex).RightSurface(0).X
                         Dim midX As Double = BinaryResources.GetDouble(17) * (wallX + surfaceX)
                         ' Only the first slice whose x range holds midX is changed, so a value on
                         ' a shared edge goes to the left slice. The end slice is not checked.
@@ -291,14 +291,14 @@ Partial Module SlopeStability2
                 If useSlopeCode = False Then
                     For sliceIndex = 0 To lastIndex
                         '   surface
-                        Slices(sliceIndex).Curvature = (0 - drivingSide) * section.Walls(0).S(stageIndex).EQ_ax * codeSet.Cases(0).F_EQ
-                        Slices(sliceIndex).Anchor = section.Walls(0).S(stageIndex).EQ_ay * codeSet.Cases(0).F_EQ
+                        Slices(sliceIndex).Curvature = (0 - drivingSide) * section.Walls(0).Stages(stageIndex).EQ_ax * codeSet.Cases(0).F_EQ
+                        Slices(sliceIndex).Anchor = section.Walls(0).Stages(stageIndex).EQ_ay * codeSet.Cases(0).F_EQ
 
                         '   surcharge
-                        Slices(sliceIndex).ExtraLoadY3 = Slices(sliceIndex).LoadFactor * section.Walls(0).S(stageIndex).EQ_ay * codeSet.Cases(0).F_EQ
+                        Slices(sliceIndex).ExtraLoadY3 = Slices(sliceIndex).LoadFactor * section.Walls(0).Stages(stageIndex).EQ_ay * codeSet.Cases(0).F_EQ
                         ' Same sign rule as Curvature, scaled by LoadFactor. Example: LoadFactor
                         ' 20, EQ_ax 0.1, drivingSide -1 and F_EQ 1 give Bearing 2.
-                        Slices(sliceIndex).Bearing = -Slices(sliceIndex).LoadFactor * section.Walls(0).S(stageIndex).EQ_ax * drivingSide * codeSet.Cases(0).F_EQ
+                        Slices(sliceIndex).Bearing = -Slices(sliceIndex).LoadFactor * section.Walls(0).Stages(stageIndex).EQ_ax * drivingSide * codeSet.Cases(0).F_EQ
                     Next
                 Else
                     '   seep/slope slice code special case
@@ -310,12 +310,12 @@ Partial Module SlopeStability2
 
                     For sliceIndex = 0 To lastIndex
                         '   surface
-                        Slices(sliceIndex).Curvature = (0 - drivingSide) * section.Walls(0).S(stageIndex).EQ_ax * slopeCodeSet.Cases(0).F_EQ
-                        Slices(sliceIndex).Anchor = section.Walls(0).S(stageIndex).EQ_ay * slopeCodeSet.Cases(0).F_EQ
+                        Slices(sliceIndex).Curvature = (0 - drivingSide) * section.Walls(0).Stages(stageIndex).EQ_ax * slopeCodeSet.Cases(0).F_EQ
+                        Slices(sliceIndex).Anchor = section.Walls(0).Stages(stageIndex).EQ_ay * slopeCodeSet.Cases(0).F_EQ
 
                         '   surcharge
-                        Slices(sliceIndex).ExtraLoadY3 = Slices(sliceIndex).LoadFactor * section.Walls(0).S(stageIndex).EQ_ay * slopeCodeSet.Cases(0).F_EQ
-                        Slices(sliceIndex).Bearing = -Slices(sliceIndex).LoadFactor * section.Walls(0).S(stageIndex).EQ_ax * drivingSide * slopeCodeSet.Cases(0).F_EQ
+                        Slices(sliceIndex).ExtraLoadY3 = Slices(sliceIndex).LoadFactor * section.Walls(0).Stages(stageIndex).EQ_ay * slopeCodeSet.Cases(0).F_EQ
+                        Slices(sliceIndex).Bearing = -Slices(sliceIndex).LoadFactor * section.Walls(0).Stages(stageIndex).EQ_ax * drivingSide * slopeCodeSet.Cases(0).F_EQ
                     Next
                 End If
 
@@ -393,8 +393,8 @@ Partial Module SlopeStability2
                 Next
 
                 If innerPoints.Count > 0 Then
-                    Dim leftLimit As Double = section.Walls(wallIndex).S(stageIndex).LeftSurface(section.Walls(wallIndex).S(stageIndex).LeftSurface.GetUpperBound(0)).X
-                    Dim rightLimit As Double = section.Walls(wallIndex).S(stageIndex).RightSurface(0).X
+                    Dim leftLimit As Double = section.Walls(wallIndex).Stages(stageIndex).LeftSurface(section.Walls(wallIndex).Stages(stageIndex).LeftSurface.GetUpperBound(0)).X
+                    Dim rightLimit As Double = section.Walls(wallIndex).Stages(stageIndex).RightSurface(0).X
                     Dim nextStart As Integer = -1
                     Dim sliceUpper As Integer = Me.Slices.GetUpperBound(0)
                     ' Needs more than two slices; otherwise no head is changed.
@@ -446,7 +446,7 @@ Partial Module SlopeStability2
                                     ' A slice starting at the right surface is kept no lower than
                                     ' that surface's first point.
                                     If Math.Round(Me.Slices(sliceIndex).LeftX, BinaryResources.GetInt(17)) = Math.Round(rightLimit, BinaryResources.GetInt(17)) Then
-                                        Me.Slices(sliceIndex).LeftHead = Math.Max(Me.Slices(sliceIndex).LeftHead, section.Walls(wallIndex).S(stageIndex).RightSurface(0).Y)
+                                        Me.Slices(sliceIndex).LeftHead = Math.Max(Me.Slices(sliceIndex).LeftHead, section.Walls(wallIndex).Stages(stageIndex).RightSurface(0).Y)
                                     End If
                                     Me.Slices(sliceIndex).SetSliceParameters(section, boring, stageIndex, soilLayers, codeSet, drivingSide, sliceLabel, False, True, False, optionFlag, forceVertical, useSlopeCode, Me, extraX, extraY, False, useSideSlopes, sideValue, project, useRu, ru, hoekBrownMode, searchSettings, isRctaMethod)
                                 End If
@@ -491,7 +491,7 @@ Partial Module SlopeStability2
 
             Do
                 '   toe pass, Passive pass, and calculation for active trial slide to pass through minimum 
-                SlopeStability2.GenerateSlipSurface(stageIndex, xPoints, yPoints, porePressures, searchSettings, section.Walls(0).S(stageIndex), centerPoint.X, centerPoint.Y, radius, drivingSide, section.Walls(wallIndex).MyWall, section, extraX, extraY, codeSet, boring, soilLayers, forceVertical, entryPoint, exitPoint, entryValue, exitValue, surfaceLine, useSlopeCode, sideFlag, project)
+                SlopeStability2.GenerateSlipSurface(stageIndex, xPoints, yPoints, porePressures, searchSettings, section.Walls(0).Stages(stageIndex), centerPoint.X, centerPoint.Y, radius, drivingSide, section.Walls(wallIndex).MyWall, section, extraX, extraY, codeSet, boring, soilLayers, forceVertical, entryPoint, exitPoint, entryValue, exitValue, surfaceLine, useSlopeCode, sideFlag, project)
 
                 Dim lastPoint As Integer = xPoints.GetUpperBound(0)  ' top point
 
@@ -552,7 +552,7 @@ Partial Module SlopeStability2
                             Dim upperX As Double, surfaceX As Double
                             upperPoint = xPoints.GetUpperBound(0)
                             upperX = xPoints(upperPoint)
-                            surfaceX = section.Walls(wall).S(stageIndex).GetSurfaceELleftX()
+                            surfaceX = section.Walls(wall).Stages(stageIndex).GetSurfaceELleftX()
                             ' A point is inserted only when the wall's left surface x lies
                             ' strictly between the two ends of the surface.
                             If surfaceX > xPoints(0) And surfaceX < upperX Then
@@ -581,7 +581,7 @@ Partial Module SlopeStability2
                         If xPoints(topIndex + 1) > section.Walls(1).MyWall.X Then
                             wallIndex = 1  'full pass
                         End If
-                    ElseIf xPoints(topIndex + 1) > section.Walls(1).MyWall.X And xPoints(0) > section.Walls(0).S(stageIndex).RightSurface(0).X Then
+                    ElseIf xPoints(topIndex + 1) > section.Walls(1).MyWall.X And xPoints(0) > section.Walls(0).Stages(stageIndex).RightSurface(0).X Then
                         '   make sure the lift pushes the sliding mass for the earth force on the other side
                         wallIndex = 1
                         drivingSide = 1
@@ -598,7 +598,7 @@ Partial Module SlopeStability2
 
             ' Slices are built once, from the final points. The earthquake switch is the first
             ' wall's setting for this stage.
-            SetSlicesFromPoints(stageIndex, drivingSide, section, boring, soilLayers, searchSettings, centerPoint, radius, codeSet, optionFlag, extraX, extraY, forceVertical, surfaceLine, useSlopeCode, useSideSlopes, sideValue, sideFlag, xPoints, yPoints, section.Walls(0).S(stageIndex).EQ_Use, project, isRctaMethod)
+            SetSlicesFromPoints(stageIndex, drivingSide, section, boring, soilLayers, searchSettings, centerPoint, radius, codeSet, optionFlag, extraX, extraY, forceVertical, surfaceLine, useSlopeCode, useSideSlopes, sideValue, sideFlag, xPoints, yPoints, section.Walls(0).Stages(stageIndex).EQ_Use, project, isRctaMethod)
 
         End Sub
 

@@ -33,7 +33,7 @@ Partial Module SlopeStability2
             ' reaches past the model on both sides.
             SetGroundSurfaceArray(SegmentNumber, myData, Y_Ground, Z_Ground, True)
 
-            GenerateSlipSurface(SegmentNumber, SINTH, COSTH, th1, mySlope, myData.Walls(0).S(SegmentNumber),
+            GenerateSlipSurface(SegmentNumber, SINTH, COSTH, th1, mySlope, myData.Walls(0).Stages(SegmentNumber),
                                 aPt_active.X, aPt_active.Y, Rad, Direction, myData.Walls(WallNumber).MyWall, myData, Y_Ground, Z_Ground, SoilCodeDefaults.Columns(0), myOptimization.Borings(myData.BoringIndex), myOptimization.Sleeves, myData.UseCustomLineMode, mySlope.BlockPointStart, mySlope.BlockPointEnd, A_Pt_act, A_pt_pass, SlidingSurface, bUseBoringPoints, False, myOptimization)
 
             'redim arrays
@@ -239,8 +239,8 @@ Partial Module SlopeStability2
             ' the optional right extension. Each surface read at index 0 must hold at least one
             ' point.
             Dim i, LastIndex_GroundSurface, LastIndex_Boring, LastIndex_Wall, iStart, iZ, iY, ii As Integer
-            LastIndex_GroundSurface = myData.Walls(0).S(SegmentNumber).LeftSurface.GetUpperBound(0)
-            LastIndex_Boring = myData.Walls(0).S(SegmentNumber).RightSurface.GetUpperBound(0)
+            LastIndex_GroundSurface = myData.Walls(0).Stages(SegmentNumber).LeftSurface.GetUpperBound(0)
+            LastIndex_Boring = myData.Walls(0).Stages(SegmentNumber).RightSurface.GetUpperBound(0)
             If AddXEndedLine = True Then iStart = 1
             ReDim Y(LastIndex_GroundSurface + iStart)
             ReDim Z(LastIndex_GroundSurface + iStart)
@@ -249,12 +249,12 @@ Partial Module SlopeStability2
                 ' The extension sits 5% of the project width past the left edge, at the height of
                 ' the first left point. With Left 0 and Right 100 this is Y = -5.
                 Y(0) = myData.ProjectInfo.Left - 0.05 * (myData.ProjectInfo.Right - myData.ProjectInfo.Left)
-                Z(0) = myData.Walls(0).S(SegmentNumber).LeftSurface(0).Y
+                Z(0) = myData.Walls(0).Stages(SegmentNumber).LeftSurface(0).Y
             End If
 
             For i = iStart To LastIndex_GroundSurface + iStart
-                Y(i) = myData.Walls(0).S(SegmentNumber).LeftSurface(i - iStart).X
-                Z(i) = myData.Walls(0).S(SegmentNumber).LeftSurface(i - iStart).Y
+                Y(i) = myData.Walls(0).Stages(SegmentNumber).LeftSurface(i - iStart).X
+                Z(i) = myData.Walls(0).Stages(SegmentNumber).LeftSurface(i - iStart).Y
             Next
             LastIndex_Wall = LastIndex_GroundSurface + iStart
             If myData.Walls(0).MyWall.WallType() <> eWallType.NoWallOpenCut Then
@@ -272,11 +272,11 @@ Partial Module SlopeStability2
                     Z(LastIndex_Wall) = Wall_Top
                 End If
                 If myData.Walls(0).MyWall.WallIsInclined = False Then
-                    If Wall_Top > myData.Walls(0).S(SegmentNumber).RightSurface(0).Y Then
+                    If Wall_Top > myData.Walls(0).Stages(SegmentNumber).RightSurface(0).Y Then
                         LastIndex_Wall += 1
                         ReDim Preserve Y(LastIndex_Wall)
                         ReDim Preserve Z(LastIndex_Wall)
-                        Y(LastIndex_Wall) = myData.Walls(0).S(SegmentNumber).RightSurface(0).X
+                        Y(LastIndex_Wall) = myData.Walls(0).Stages(SegmentNumber).RightSurface(0).X
                         Z(LastIndex_Wall) = Wall_Top
                     End If
                 Else
@@ -286,7 +286,7 @@ Partial Module SlopeStability2
                         LastIndex_Wall += 1
                         ReDim Preserve Y(LastIndex_Wall)
                         ReDim Preserve Z(LastIndex_Wall)
-                        Y(LastIndex_Wall) = myData.Walls(0).S(SegmentNumber).RightSurface(0).X
+                        Y(LastIndex_Wall) = myData.Walls(0).Stages(SegmentNumber).RightSurface(0).X
                         Z(LastIndex_Wall) = Wall_Top
                     Else
                         LastIndex_Wall += 1
@@ -295,8 +295,8 @@ Partial Module SlopeStability2
                         ' This moves the point sideways by the drop times tan(BetaWall), down to
                         ' the right surface level. A drop from 10 to 4 at 30 degrees shifts Y by 6
                         ' x 0.577, about 3.46.
-                        Y(LastIndex_Wall) = Y(LastIndex_Wall - 1) + (Z(LastIndex_Wall - 1) - myData.Walls(0).S(SegmentNumber).RightSurface(0).Y) * Math.Tan(GeometryHelpers.ToRadians(myData.Walls(0).MyWall.BetaWall))
-                        Z(LastIndex_Wall) = myData.Walls(0).S(SegmentNumber).RightSurface(0).Y
+                        Y(LastIndex_Wall) = Y(LastIndex_Wall - 1) + (Z(LastIndex_Wall - 1) - myData.Walls(0).Stages(SegmentNumber).RightSurface(0).Y) * Math.Tan(GeometryHelpers.ToRadians(myData.Walls(0).MyWall.BetaWall))
+                        Z(LastIndex_Wall) = myData.Walls(0).Stages(SegmentNumber).RightSurface(0).Y
                     End If
 
                 End If
@@ -311,8 +311,8 @@ Partial Module SlopeStability2
 
             For i = 0 To LastIndex_Boring
                 ii = iZ + i
-                Y(ii) = myData.Walls(0).S(SegmentNumber).RightSurface(i).X
-                Z(ii) = myData.Walls(0).S(SegmentNumber).RightSurface(i).Y
+                Y(ii) = myData.Walls(0).Stages(SegmentNumber).RightSurface(i).X
+                Z(ii) = myData.Walls(0).Stages(SegmentNumber).RightSurface(i).Y
             Next
 
             If myData.GetNumberOfWalls > 0 Then
@@ -323,29 +323,29 @@ Partial Module SlopeStability2
                 For i = 1 To myData.GetNumberOfWalls
 
 
-                    LastIndex_GroundSurface = myData.Walls(i).S(SegmentNumber).LeftSurface.GetUpperBound(0)
+                    LastIndex_GroundSurface = myData.Walls(i).Stages(SegmentNumber).LeftSurface.GetUpperBound(0)
                     If myData.Walls(i).MyWall.WallType() <> eWallType.NoWallOpenCut Then
                         Dim Wall_Top As Double = myData.Walls(i).MyWall.Top
                         If myData.Anchors.Count > 0 Then Wall_Top = Math.Max(Wall_Top, myData.ReturnActiveWallTop(myData.Walls(i).MyWall, SegmentNumber, i, False))
                         ' The test uses this wall's own last left-surface point, not the last
                         ' point already in the array.
-                        If Wall_Top > myData.Walls(i).S(SegmentNumber).LeftSurface(LastIndex_GroundSurface).Y Then
+                        If Wall_Top > myData.Walls(i).Stages(SegmentNumber).LeftSurface(LastIndex_GroundSurface).Y Then
                             LastIndex_Wall += 1
                             ReDim Preserve Y(LastIndex_Wall)
                             ReDim Preserve Z(LastIndex_Wall)
                             Y(LastIndex_Wall) = myData.Walls(i).MyWall.X
                             Z(LastIndex_Wall) = Wall_Top
                         End If
-                        If Wall_Top > myData.Walls(i).S(SegmentNumber).RightSurface(0).Y Then
+                        If Wall_Top > myData.Walls(i).Stages(SegmentNumber).RightSurface(0).Y Then
                             LastIndex_Wall += 1
                             ReDim Preserve Y(LastIndex_Wall)
                             ReDim Preserve Z(LastIndex_Wall)
-                            Y(LastIndex_Wall) = myData.Walls(i).S(SegmentNumber).RightSurface(0).X
+                            Y(LastIndex_Wall) = myData.Walls(i).Stages(SegmentNumber).RightSurface(0).X
                             Z(LastIndex_Wall) = Wall_Top
                         End If
                     End If
 
-                    LastIndex_Boring = myData.Walls(i).S(SegmentNumber).RightSurface.GetUpperBound(0)
+                    LastIndex_Boring = myData.Walls(i).Stages(SegmentNumber).RightSurface.GetUpperBound(0)
 
                     ' Appends after whatever the array already holds.
                     iStart = Y.GetUpperBound(0) + 1
@@ -356,8 +356,8 @@ Partial Module SlopeStability2
 
                     For ii = 0 To LastIndex_Boring
                         iY = iStart + ii
-                        Y(iY) = myData.Walls(i).S(SegmentNumber).RightSurface(ii).X
-                        Z(iY) = myData.Walls(i).S(SegmentNumber).RightSurface(ii).Y
+                        Y(iY) = myData.Walls(i).Stages(SegmentNumber).RightSurface(ii).X
+                        Z(iY) = myData.Walls(i).Stages(SegmentNumber).RightSurface(ii).Y
                     Next
 
                 Next

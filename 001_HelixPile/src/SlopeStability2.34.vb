@@ -450,7 +450,7 @@ SKIP:
                 dpMinSO1.Lfix = Math.Sqrt((xp - XT) ^ 2 + (yp - yt) ^ 2)
 
 
-                ultimateLoad = Calculations.Tieback.Tieback_CAPG(stage, dpMinSO1, section.Walls(support.WallIndex).S(stage), section.Water(support.WallIndex, stage), section.MyWall(support.WallIndex), boring, iCode, unitSystem, soils, codeSet, section, section.UseSoilBonds, tiebacks(support.Index), isSeismic, useSoilCode, TiebackID, section.Walls(support.WallIndex).b, project)
+                ultimateLoad = Calculations.Tieback.Tieback_CAPG(stage, dpMinSO1, section.Walls(support.WallIndex).Stages(stage), section.Water(support.WallIndex, stage), section.MyWall(support.WallIndex), boring, iCode, unitSystem, soils, codeSet, section, section.UseSoilBonds, tiebacks(support.Index), isSeismic, useSoilCode, TiebackID, section.Walls(support.WallIndex).Settings, project)
                 Dim FStopM1 As Double = 1
                 Dim FStrM1 As Double = 1
                 Dim FSmosM1 As Double = 1
@@ -464,13 +464,13 @@ SKIP:
                 Else
                     FStopM1 = FStrM1
                 End If
-                If section.Walls(0).S(stage).Use_UserTiebackGEOFS Then
-                    FGeoUltimate = section.Walls(0).S(stage).FS_TiebackGEO
+                If section.Walls(0).Stages(stage).Use_UserTiebackGEOFS Then
+                    FGeoUltimate = section.Walls(0).Stages(stage).FS_TiebackGEO
 
                 End If
                 ' Any soil-code mode adds the skin mobilisation factor, and drops the geotechnical
                 ' factor to 1 unless the code allows a user value.
-                If section.Walls(0).S(stage).SoilCode_Use Or section.Walls(0).S(stage).UseMultipleCodes Or useSoilCode Then
+                If section.Walls(0).Stages(stage).SoilCode_Use Or section.Walls(0).Stages(stage).UseMultipleCodes Or useSoilCode Then
                     Fmobiliz_Global = codeSet.Cases(0).F_Qskin
                     If codeSet.Cases(0).AllowFSgeoUSER = False Then
                         FGeoUltimate = 1

@@ -45,7 +45,7 @@ Partial Module SlopeStability2
             End Select
 
             DE = (EL3 - EL2) / vertical_n
-            myWaterEL = FlowBoundaryHelpers.Water_EL(j, GW, EL1, loads.X, MyProject.Walls(0).S(j))
+            myWaterEL = FlowBoundaryHelpers.Water_EL(j, GW, EL1, loads.X, MyProject.Walls(0).Stages(j))
             deltaE(0) = EL3
             For ii = 0 To vertical_n
                 deltaE(ii) = EL3 - DE * ii
@@ -145,7 +145,7 @@ Partial Module SlopeStability2
             End Select
 
             Dim DE As Double = (EL3 - EL2) / vertical_n
-            Dim myWaterEL As Double = FlowBoundaryHelpers.Water_EL(j, GW, EL1, loads.X, MyProject.Walls(0).S(j))
+            Dim myWaterEL As Double = FlowBoundaryHelpers.Water_EL(j, GW, EL1, loads.X, MyProject.Walls(0).Stages(j))
             deltaE(0) = EL3
             For ii = 0 To vertical_n
                 deltaE(ii) = EL3 - DE * ii
@@ -238,7 +238,7 @@ Partial Module SlopeStability2
             End Select
 
             Dim DE As Double = (EL3 - EL2) / vertical_n
-            Dim myWaterEL As Double = FlowBoundaryHelpers.Water_EL(j, GW, EL1, loads.X, MyProject.Walls(0).S(j))
+            Dim myWaterEL As Double = FlowBoundaryHelpers.Water_EL(j, GW, EL1, loads.X, MyProject.Walls(0).Stages(j))
             deltaE(0) = EL3
             For ii = 0 To vertical_n
                 deltaE(ii) = EL3 - DE * ii
@@ -295,9 +295,9 @@ Partial Module SlopeStability2
                                         ByRef MYLATERAL As List(Of EarthPressure.SoilLayer2), ByRef mESF As SoilCodeDefaults.SoilCodeSet, ByRef UseSoilMassParameters As Boolean,
                                         ByRef myMsg As FileUtilities.LogFile, ByRef IsElement As Boolean, ByRef mywall() As WallDesign.Wall, ByRef Slab As CountryLookup.ProjectModel)
 
-            Dim iGradient As Double = MyProject.Walls(j).S(i).WallTopActive
-            Dim iTop = MyProject.Walls(j).S(i).WallBottomActive
-            Dim iBottom As Double = Math.Min(MyProject.Walls(j).S(i).LeftSurface(MyProject.Walls(j).S(i).LeftSurface.GetUpperBound(0)).Y, MyProject.Walls(j).S(i).RightSurface(0).Y)
+            Dim iGradient As Double = MyProject.Walls(j).Stages(i).WallTopActive
+            Dim iTop = MyProject.Walls(j).Stages(i).WallBottomActive
+            Dim iBottom As Double = Math.Min(MyProject.Walls(j).Stages(i).LeftSurface(MyProject.Walls(j).Stages(i).LeftSurface.GetUpperBound(0)).Y, MyProject.Walls(j).Stages(i).RightSurface(0).Y)
             Dim iMsg As String
             Dim iT As Double = iTop
             Dim Wall_nk, TxA, WCs, StiffRatio, iSpacing As Double
@@ -307,7 +307,7 @@ Partial Module SlopeStability2
                 iT = iTop
             Else
                 Dim iBoringTempData As New WallAnalysis.WallSolver
-                iBoringTempData = MyProject.Walls(j).b
+                iBoringTempData = MyProject.Walls(j).Settings
                 Dim iWall As New WallDesign.Wall
                 iWall = MyProject.GetWallSection(j, Slab)
                 SlopeStability.WINPARA_SetDefaultWallMaterial(iWall, j, Nothing, TxA,
@@ -422,7 +422,7 @@ Partial Module SlopeStability2
                     If Not myMsg Is Nothing Then
                         myMsg.WriteMSG(iMsg)
                     End If
-                    iTempEL = iBottom - MyProject.Walls(j).S(i).bl - LTR(kk)
+                    iTempEL = iBottom - MyProject.Walls(j).Stages(i).bl - LTR(kk)
                     iT = Math.Min(iT, iTempEL)
                     iT = Math.Max(iT, iTop)
                 End If

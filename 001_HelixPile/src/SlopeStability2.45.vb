@@ -552,9 +552,9 @@ CheckPointIntersections:        'Modified around 20.7.2018
         Public Function PointFallsWithinWallNotRT(ByRef Section As SummaryTableBuilder.DesignSection, ByRef TestPoint As GraphDrawing2.DataPoint, ByRef StageID As Integer) As Boolean
             For i = BinaryResources.GetInt(1) To Section.GetNumberOfWalls()
                 If Not Section.Walls(i).MyWall.UseRT_Wall Then
-                    If Section.Walls(i).S(StageID).fb Then
-                        If TestPoint.X > Section.Walls(i).S(StageID).GetSurfaceELleftX() And TestPoint.X < Section.Walls(i).S(StageID).b(BinaryResources.GetInt(1)).X Then
-                            If TestPoint.Y > Section.Walls(i).S(StageID).WallBottomActive Then
+                    If Section.Walls(i).Stages(StageID).fb Then
+                        If TestPoint.X > Section.Walls(i).Stages(StageID).GetSurfaceELleftX() And TestPoint.X < Section.Walls(i).Stages(StageID).b(BinaryResources.GetInt(1)).X Then
+                            If TestPoint.Y > Section.Walls(i).Stages(StageID).WallBottomActive Then
                                 Return BinaryResources.GetInt(0) <> 0
                             End If
                         End If

@@ -78,9 +78,9 @@ Partial Friend Module SlopeStability2
             ReDim NEW_POPULATION(AUTO_POPULATIONSIZE - 1)
             ReDim FORCE_NEW_POPULATION(AUTO_POPULATIONSIZE - 1)
 
-            If SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).S(case_no).user_surf_input Then
+            If SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).Stages(case_no).user_surf_input Then
 
-                sliding_surface = GenerateSlidingSurfaceFromInitialLine(SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).S(case_no).sl, SLIDE_Project_NEW, case_no, AnalysisNo)
+                sliding_surface = GenerateSlidingSurfaceFromInitialLine(SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).Stages(case_no).sl, SLIDE_Project_NEW, case_no, AnalysisNo)
                 If Not (sliding_surface Is Nothing) Then
 
                     AnalyzeSlopeStabilityCase(case_no, SLIDE_Project_NEW, SoilCodes, AnalysisNo, boringData, soilLayers, AUTO_Opts, SELECT_VALUE, correction,
@@ -436,7 +436,7 @@ Partial Friend Module SlopeStability2
                                 CopySlices(Me, Analysis)
                                 CopySoilNailForceToSoilNails(case_no, Me, SLIDE_Project_NEW)
                                 Analysis.DR_Side = AnalysisNo
-                                SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).S(case_no).results_valid = CBool(BinaryResources.GetInt(0))
+                                SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).Stages(case_no).results_valid = CBool(BinaryResources.GetInt(0))
                                 gaTextBoxOutput = TextDecoder.Decode("", 62331) & case_no & TextDecoder.Decode("", 62779) & AUTO_GENERATIONCOUNT & TextDecoder.Decode("", 63325) & Math.Round(minFS_User, BinaryResources.GetInt(15)) & vbCrLf
                                 UnitConversions.ProjectName = gaTextBoxOutput
                                 UnitConversions.Update_TXTbox(tbxSlopeStab, gaTextBoxOutput)
@@ -616,7 +616,7 @@ Partial Friend Module SlopeStability2
                 CopySlices(Me, Analysis)
                 CopySoilNailForceToSoilNails(case_no, Me, SLIDE_Project_NEW)
                 Analysis.DR_Side = AnalysisNo
-                SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).S(case_no).results_valid = CBool(BinaryResources.GetInt(0))
+                SLIDE_Project_NEW.Walls(BinaryResources.GetInt(1)).Stages(case_no).results_valid = CBool(BinaryResources.GetInt(0))
                 SetSlopeStabilityResultsForDS(SLIDE_Project_NEW, case_no, AUTO_Opts, Analysis)
 
                 gaTextBoxOutput = TextDecoder.Decode("", 62331) & case_no & " Method Slope Convergence Min FS = " & Math.Round(minFS_User, BinaryResources.GetInt(15)) & " with: " & exploration_success_count & " Soil Nail Success!" & vbCrLf

@@ -109,11 +109,11 @@ Partial Module SlopeStability2
 
             ReDim LuckyNestFS(AUTO_DS_ITER - BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1)
 
-            If Design.Walls(BinaryResources.GetInt(1)).S(CURRENT_SRF_ID).DEEP_SEARCH Then
+            If Design.Walls(BinaryResources.GetInt(1)).Stages(CURRENT_SRF_ID).DEEP_SEARCH Then
 
                 'Update elite population with deep search solution
 
-                Dim DS_SURFACE As SurfaceLineModule.SurfaceLine = GenerateSlidingSurfaceFromInitialLine(Design.Walls(BinaryResources.GetInt(1)).S(CURRENT_SRF_ID).DS_initial_surface, Design, CURRENT_SRF_ID, DR_SIDE_ID)
+                Dim DS_SURFACE As SurfaceLineModule.SurfaceLine = GenerateSlidingSurfaceFromInitialLine(Design.Walls(BinaryResources.GetInt(1)).Stages(CURRENT_SRF_ID).DS_initial_surface, Design, CURRENT_SRF_ID, DR_SIDE_ID)
 
                 If DS_SURFACE IsNot Nothing Then
 
@@ -285,7 +285,7 @@ Partial Module SlopeStability2
 
                             SlopeStabilityResults.DR_Side = DR_SIDE_ID
 
-                            Design.Walls(BinaryResources.GetInt(1)).S(CURRENT_SRF_ID).DONE_COMPUT = CBool(BinaryResources.GetInt(0))
+                            Design.Walls(BinaryResources.GetInt(1)).Stages(CURRENT_SRF_ID).DONE_COMPUT = CBool(BinaryResources.GetInt(0))
 
                             MSG = "Improvement for Surface " & CStr(CURRENT_SRF_ID) & " (" & CStr(AUTO_IGEN) & ")" & " new min FS=  " & CStr(System.Math.Round(AUTO_FScs_DR, BinaryResources.GetInt(15))) & TextDecoder.Decode("", 58107)
 
@@ -434,7 +434,7 @@ Partial Module SlopeStability2
 
                 SlopeStabilityResults.DR_Side = DR_SIDE_ID
 
-                Design.Walls(BinaryResources.GetInt(1)).S(CURRENT_SRF_ID).DONE_COMPUT = CBool(BinaryResources.GetInt(0))
+                Design.Walls(BinaryResources.GetInt(1)).Stages(CURRENT_SRF_ID).DONE_COMPUT = CBool(BinaryResources.GetInt(0))
 
                 SetSlopeStabilityResultsForDS(Design, CURRENT_SRF_ID, AUTO_PARAMETERS, SlopeStabilityResults)
 

@@ -66,9 +66,9 @@ Partial Module SlopeStability2
 
             Dim hasSteepTerrain As Boolean = HasVerticalOrSteepSurface(surfaceSlopeSupportX, surfaceSlopeSupportY, AutoInfo.AUTO_XLmin, AutoInfo.AUTO_XRmax, BinaryResources.GetDouble(373))
 
-            If project.Walls(BinaryResources.GetInt(1)).S(ActivePhaseNumber).cv Then
+            If project.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).cv Then
                 Try
-                    Dim initialCustomSlidingSurface As SurfaceLineModule.SurfaceLine = GenerateSlidingSurfaceFromInitialLine(project.Walls(BinaryResources.GetInt(1)).S(ActivePhaseNumber).cw, project, ActivePhaseNumber, sideIndex)
+                    Dim initialCustomSlidingSurface As SurfaceLineModule.SurfaceLine = GenerateSlidingSurfaceFromInitialLine(project.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).cw, project, ActivePhaseNumber, sideIndex)
                     If initialCustomSlidingSurface IsNot Nothing Then
                         AnalyzeSlopeStabilityCase(ActivePhaseNumber, project, soilCodes, sideIndex, boringData, soilLayers, AutoInfo, caseSlipPoint, caseValue, nRigidRetLayer, ActiveLayerIndex, surfaceSlopeSupportX, surfaceSlopeSupportY, caseFlag, leftBlockPoint, rightBlockPoint, actValue, pasValue, initialCustomSlidingSurface, analyzeSlopeStabilityOnly, RWY, RWX, BinaryResources.GetDouble(9), caseDone, casePoint, caseOption, (BinaryResources.GetInt(0) <> 0), searchLog, showErrorMsg, projectModelData.Walls, projectModelData)
                         If Me.HasResult Then
@@ -402,7 +402,7 @@ Partial Module SlopeStability2
                                         CopySlices(Me, resultAnalysis)
                                         CopySoilNailForceToSoilNails(ActivePhaseNumber, Me, project)
                                         resultAnalysis.DR_Side = sideIndex
-                                        project.Walls(BinaryResources.GetInt(1)).S(ActivePhaseNumber).co = (BinaryResources.GetInt(0) <> 0)
+                                        project.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).co = (BinaryResources.GetInt(0) <> 0)
 
                                         Dim upperIndex As Integer = neighbourPoint.Points.GetUpperBound(BinaryResources.GetInt(1))
                                         Dim boundaryTag As String = If(movingPointIsAtBoundary AndAlso selectedPointIndex = 0, TextDecoder.Decode("", 58536), If(movingPointIsAtBoundary AndAlso selectedPointIndex = upperIndex, TextDecoder.Decode("", 62936), ""))
@@ -716,7 +716,7 @@ Partial Module SlopeStability2
                     CopySlices(Me, resultAnalysis)
                     CopySoilNailForceToSoilNails(ActivePhaseNumber, Me, project)
                     resultAnalysis.DR_Side = sideIndex
-                    project.Walls(BinaryResources.GetInt(1)).S(ActivePhaseNumber).co = (BinaryResources.GetInt(0) <> 0)
+                    project.Walls(BinaryResources.GetInt(1)).Stages(ActivePhaseNumber).co = (BinaryResources.GetInt(0) <> 0)
 
                     SetSlopeStabilityResultsForDS(project, ActivePhaseNumber, AutoInfo, resultAnalysis)
 

@@ -454,10 +454,10 @@ Partial Module SlopeStability2
 
             For i As Integer = 0 To acad.GetNumberOfWalls()
                 ' Walls that are not active at stage iNDG are skipped altogether.
-                If acad.Walls(i).S(iNDG).fb Then  ' Wall is active
+                If acad.Walls(i).Stages(iNDG).fb Then  ' Wall is active
                     Dim WallX As Double = acad.Walls(i).MyWall.X
-                    Dim WallBottomX As Double = acad.Walls(i).S(iNDG).b(0).X  ' Active wall bottom coordinate
-                    Dim WallBottomElev As Double = acad.Walls(i).S(iNDG).WallBottomActive
+                    Dim WallBottomX As Double = acad.Walls(i).Stages(iNDG).b(0).X  ' Active wall bottom coordinate
+                    Dim WallBottomElev As Double = acad.Walls(i).Stages(iNDG).WallBottomActive
 
                     ' Calculate affected region for this wall
                     Dim LeftBound As Double = System.Math.Min(WallX, WallBottomX)
@@ -582,10 +582,10 @@ Partial Module SlopeStability2
             Dim SLOPE_PROTECTION As Double = 2.0  ' Prevent sharp angle creation
 
             For i As Integer = 0 To acad.GetNumberOfWalls()
-                If acad.Walls(i).S(iNDG).fb Then
+                If acad.Walls(i).Stages(iNDG).fb Then
                     Dim WallX As Double = acad.Walls(i).MyWall.X
-                    Dim WallBottomX As Double = acad.Walls(i).S(iNDG).b(0).X
-                    Dim WallBottomElev As Double = acad.Walls(i).S(iNDG).WallBottomActive
+                    Dim WallBottomX As Double = acad.Walls(i).Stages(iNDG).b(0).X
+                    Dim WallBottomElev As Double = acad.Walls(i).Stages(iNDG).WallBottomActive
 
                     Dim LeftBound As Double = System.Math.Min(WallX, WallBottomX)
                     Dim RightBound As Double = System.Math.Max(WallX, WallBottomX)

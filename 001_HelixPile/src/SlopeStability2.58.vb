@@ -19,11 +19,11 @@ Partial Module SlopeStability2
 
             'Lower points and segments that overlap the wall
             For i = 0 To d_str.GetNumberOfWalls Step 1
-                If d_str.Walls(i).S(SideIndex).fb = True Then
+                If d_str.Walls(i).Stages(SideIndex).fb = True Then
                     Dim WallX As Double, WallBottomX As Double, WallBottomElevation As Double
                     WallX = d_str.Walls(i).MyWall.X
-                    WallBottomX = d_str.Walls(i).S(SideIndex).RightSurface(0).X
-                    WallBottomElevation = d_str.Walls(i).S(SideIndex).WallBottomActive
+                    WallBottomX = d_str.Walls(i).Stages(SideIndex).RightSurface(0).X
+                    WallBottomElevation = d_str.Walls(i).Stages(SideIndex).WallBottomActive
                     Dim Wallxmin As Double, wallxmax As Double
                     ' The wall span runs between the wall X and the first point of its right
                     ' surface, in whichever order they fall.
@@ -205,7 +205,7 @@ Partial Module SlopeStability2
 
         Public Sub ApplyWavePressuresOnSliceSurface(ByRef d_str As SummaryTableBuilder.DesignSection, ByRef SliceIndex As Integer, ByRef DesignMethod As SlopeSearchSettings)
             'Purpose: To apply the Wave Pressures on the surface of the slices
-            If d_str.Walls(0).S(SliceIndex).WaveSettings.DesignMethod = SheetPileDesign.GeneralAppliedPressureType.DistributedPressure Then
+            If d_str.Walls(0).Stages(SliceIndex).WaveSettings.DesignMethod = SheetPileDesign.GeneralAppliedPressureType.DistributedPressure Then
                 'Pressure is going to be applied as a horizontal line force distributed over the slice surface
 
                 Dim d_FR As Slice, WaterUnitWeight As Double

@@ -82,13 +82,13 @@ Partial Module SlopeStability2
                             If sl.WallIsActive(ColumnIndex, BD) Then
 
 
-                                y1 = System.Math.Max(sl.Walls(BD).S(ColumnIndex).LeftSurface(sl.Walls(BD).S(ColumnIndex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y, sl.Walls(BD).S(ColumnIndex).RightSurface(BinaryResources.GetInt(1)).Y)
-                                y1 = System.Math.Max(y1, sl.Walls(BD).S(ColumnIndex).WallTopActive)
-                                y1 = System.Math.Max(y1, sl.Walls(BD).S(ColumnIndex).C_elevation_Right)
+                                y1 = System.Math.Max(sl.Walls(BD).Stages(ColumnIndex).LeftSurface(sl.Walls(BD).Stages(ColumnIndex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y, sl.Walls(BD).Stages(ColumnIndex).RightSurface(BinaryResources.GetInt(1)).Y)
+                                y1 = System.Math.Max(y1, sl.Walls(BD).Stages(ColumnIndex).WallTopActive)
+                                y1 = System.Math.Max(y1, sl.Walls(BD).Stages(ColumnIndex).C_elevation_Right)
                                 LeftHead = y1
                                 RightHead = y1
                                 WallIndex = BD
-                                y2 = sl.Walls(BD).S(ColumnIndex).WallBottomActive
+                                y2 = sl.Walls(BD).Stages(ColumnIndex).WallBottomActive
                                 If System.Math.Max(BottomLeftY, BottomLevel) >= y2 Then IsBelowWall = BinaryResources.GetInt(0) <> 0 Else IsBelowWall = BinaryResources.GetInt(1) <> 0
                                 Exit For
                             End If
@@ -130,7 +130,7 @@ Partial Module SlopeStability2
             'get the water pressures
             If IncludeLeft Then
                 'get the water surface. To be done only once per column
-                r_Method = TextDecoder.Decode("", 60640) : Eta = FlowBoundaryHelpers.Water_EL(ColumnIndex, LeftX, sl, leftWaterIndex, sl.Walls(BinaryResources.GetInt(1)).S(ColumnIndex))
+                r_Method = TextDecoder.Decode("", 60640) : Eta = FlowBoundaryHelpers.Water_EL(ColumnIndex, LeftX, sl, leftWaterIndex, sl.Walls(BinaryResources.GetInt(1)).Stages(ColumnIndex))
                 'Get the JWD if applicable
                 If BottomLeftY < Eta Then
                     Surcharge = FlowBoundaryHelpers.Water_UatXYZ(ColumnIndex, sl, LeftX, BottomLeftY, BinaryResources.GetDouble(8), sl.ProjectInfo)
@@ -152,7 +152,7 @@ Partial Module SlopeStability2
                 UseSoilMassProperties = analysis.UseSoilMassParameters(LeftX, BottomLeftY)
 
                 Dim w_2 As Double = Eta
-                If searchSettings.UseWavePressuresOnSurface And sl.Walls(BinaryResources.GetInt(1)).S(ColumnIndex).WaveSettings.DesignMethod > BinaryResources.GetInt(1) Then w_2 = sl.FindApplicableWaterElevationForWave(LeftX, ColumnIndex, w_2, BinaryResources.GetInt(0) <> 0)
+                If searchSettings.UseWavePressuresOnSurface And sl.Walls(BinaryResources.GetInt(1)).Stages(ColumnIndex).WaveSettings.DesignMethod > BinaryResources.GetInt(1) Then w_2 = sl.FindApplicableWaterElevationForWave(LeftX, ColumnIndex, w_2, BinaryResources.GetInt(0) <> 0)
                 r_Method = TextDecoder.Decode("", 59589)
                 Factor = SurfaceCalculations.SVE(project.Slabs, ColumnIndex, LeftX + System.Math.Abs(Xo), BottomLeftY, w_2, BinaryResources.GetDouble(8), boringData,
                                                  BinaryResources.GetInt(1) <> 0, sl.ProjectInfo.UnitSystem, soil, sl, BinaryResources.GetInt(1) <> 0, FilterWasApplied,
@@ -168,7 +168,7 @@ Partial Module SlopeStability2
                     Depth = soilProps.FrictionAngle : LeftC = soilProps.Cohesion * sl.ProjectInfo.w : FirstMode = soilProps.SoilType : EndNode = soilProps.RockStrengthModel
                     LeftRockQu = soilProps.RockQu / soilCodes.Cases(BinaryResources.GetInt(1)).F_Su : LeftGsi = soilProps.GeologicalStrengthIndex : Friction = RockShearModels.ShearStrength.Return_ahb(soilProps.RockStrengthModel, soilProps.GeologicalStrengthIndex) : Cohesion = soilProps.DilationAngle : Density = soilProps.FactorJ
                     LeftMi = soilProps.HoekBrownMi : LeftDhb = soilProps.HoekBrownDisturbance
-                    If FirstMode = BinaryResources.GetInt(0) And sl.Walls(BinaryResources.GetInt(1)).S(ColumnIndex).UndrainedAnalysis = BinaryResources.GetInt(2) Then Surcharge = BinaryResources.GetDouble(8) : MomentCoefficientLeft = BinaryResources.GetDouble(8) : Capacity = Factor
+                    If FirstMode = BinaryResources.GetInt(0) And sl.Walls(BinaryResources.GetInt(1)).Stages(ColumnIndex).UndrainedAnalysis = BinaryResources.GetInt(2) Then Surcharge = BinaryResources.GetDouble(8) : MomentCoefficientLeft = BinaryResources.GetDouble(8) : Capacity = Factor
 
                     If FirstMode = BinaryResources.GetInt(16) AndAlso EndNode >= BinaryResources.GetInt(0) Then
 
@@ -192,7 +192,7 @@ Partial Module SlopeStability2
 
             If IncludeRight Or If(WallIndex < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) Then
                 'get the water surface. To be done only once per column
-                r_Method = TextDecoder.Decode("", 60084) : RightSurfaceY = FlowBoundaryHelpers.Water_EL(ColumnIndex, RightX, sl, rightWaterIndex, sl.Walls(BinaryResources.GetInt(1)).S(ColumnIndex))
+                r_Method = TextDecoder.Decode("", 60084) : RightSurfaceY = FlowBoundaryHelpers.Water_EL(ColumnIndex, RightX, sl, rightWaterIndex, sl.Walls(BinaryResources.GetInt(1)).Stages(ColumnIndex))
                 'Get the JWD if applicable
                 If BottomLevel < RightSurfaceY Then
                     Elevation = FlowBoundaryHelpers.Water_UatXYZ(ColumnIndex, sl, RightX, BottomLevel, BinaryResources.GetDouble(8), sl.ProjectInfo)
@@ -226,7 +226,7 @@ Partial Module SlopeStability2
 
                 r_Method = TextDecoder.Decode("", 63516)
                 Dim w_2 As Double = RightSurfaceY
-                If searchSettings.UseWavePressuresOnSurface AndAlso sl.Walls(BinaryResources.GetInt(1)).S(ColumnIndex).WaveSettings.DesignMethod > BinaryResources.GetInt(1) Then w_2 = sl.FindApplicableWaterElevationForWave(RightX, ColumnIndex, w_2, BinaryResources.GetInt(0) <> 0)
+                If searchSettings.UseWavePressuresOnSurface AndAlso sl.Walls(BinaryResources.GetInt(1)).Stages(ColumnIndex).WaveSettings.DesignMethod > BinaryResources.GetInt(1) Then w_2 = sl.FindApplicableWaterElevationForWave(RightX, ColumnIndex, w_2, BinaryResources.GetInt(0) <> 0)
                 Margin = SurfaceCalculations.SVE(project.Slabs, ColumnIndex, RightX - System.Math.Abs(Xo), BottomLevel, w_2, BinaryResources.GetDouble(8), boringData,
                                                  BinaryResources.GetInt(1) <> 0, sl.ProjectInfo.UnitSystem, soil, sl, BinaryResources.GetInt(1) <> 0, FilterWasApplied,
                                                  soilCodes, BinaryResources.GetInt(0) <> 0, project)
@@ -234,7 +234,7 @@ Partial Module SlopeStability2
                 If Built_in_the_Water Then Elevation = refill_slope * Margin : Abscissa = BinaryResources.GetDouble(8)
 
                 Demand = Margin + Abscissa - Elevation
-                If Iteration = BinaryResources.GetInt(0) And sl.Walls(BinaryResources.GetInt(1)).S(ColumnIndex).UndrainedAnalysis = BinaryResources.GetInt(2) Then
+                If Iteration = BinaryResources.GetInt(0) And sl.Walls(BinaryResources.GetInt(1)).Stages(ColumnIndex).UndrainedAnalysis = BinaryResources.GetInt(2) Then
                     Elevation = BinaryResources.GetDouble(8) : Abscissa = BinaryResources.GetDouble(8)
                     Demand = Margin
 

@@ -25,7 +25,7 @@ Partial Module SlopeStability2
             Else
                 ' Without a sliding surface, finite-element results are used instead. SolutionID
                 ' must be set first, because it selects the row of CumulativeForce read below.
-                If MySoil.UseFE() AndAlso MySoil.Walls(BinaryResources.GetInt(1)).S(i).f Then
+                If MySoil.UseFE() AndAlso MySoil.Walls(BinaryResources.GetInt(1)).Stages(i).f Then
                     ' CInt rounds to the nearest whole number, with halves going to even, so a
                     ' stored value such as 2.5 selects row 2.
                     SolutionID = CInt(MyNail.BendingMoments(i))
@@ -42,12 +42,12 @@ Partial Module SlopeStability2
             ' block below may each overwrite them, and the later write wins.
             PallSTR(i) = Tieback(TiebackIndex).Fall
             PultSTR(i) = Tieback(TiebackIndex).Fmax
-            Select Case MySoil.Walls(BinaryResources.GetInt(1)).S(i).ey
+            Select Case MySoil.Walls(BinaryResources.GetInt(1)).Stages(i).ey
                 Case BinaryResources.GetInt(0)
-                    PallSTR(i) = Tieback(TiebackIndex).TiebackFmax(MySoil.ProjectInfo, MySoil.Walls(BinaryResources.GetInt(1)).S(i).FS_TiebackSTR)
+                    PallSTR(i) = Tieback(TiebackIndex).TiebackFmax(MySoil.ProjectInfo, MySoil.Walls(BinaryResources.GetInt(1)).Stages(i).FS_TiebackSTR)
                 Case BinaryResources.GetInt(3)
 
-                    Dim TempFS As Double = MySoil.Walls(BinaryResources.GetInt(1)).S(i).FS_TiebackSTR
+                    Dim TempFS As Double = MySoil.Walls(BinaryResources.GetInt(1)).Stages(i).FS_TiebackSTR
                     If SteelCodes.CodeRecords(MySoil.SteelCodeIndex).v AndAlso SteelCodes.CodeRecords(MySoil.SteelCodeIndex).w IsNot Nothing Then
                         TempFS = SteelCodes.CodeRecords(MySoil.SteelCodeIndex).w.ReturnAlphaTieback(Tieback(TiebackIndex), MySoil.ProjectInfo)
                         PallSTR(i) = Tieback(TiebackIndex).TiebackFmax(MySoil.ProjectInfo, TempFS)

@@ -70,7 +70,7 @@ Partial Module SlopeStability2
                             piste += 1
                         End If
                         If IncludeShear = True Then j = Curvature(i) Else j = -1
-                        sx(piste, 0) = CStr(i) & " " & ck.Walls(0).S(i).Name
+                        sx(piste, 0) = CStr(i) & " " & ck.Walls(0).Stages(i).Name
                         If IsActive(i) = True Then
                             sx(piste, 1) = Math.Round(Fx(i), bi.Style)
                             sx(piste, BinaryResources.GetInt(3)) = Math.Round(AxialForce(i), bi.Style)

@@ -25,7 +25,7 @@ Partial Friend Module SlopeStability2
                     ResultString(1, 0) = ResStrings.strSymbol '"Symbol"
                     ResultString(BinaryResources.GetInt(3), 0) = ResStrings.strUnitDistance & "(m)"
                     If StageIndex >= 0 Then
-                        ResultString(BinaryResources.GetInt(3), 0) = ResultString(BinaryResources.GetInt(3), 0) & vbCrLf & ResStrings.strUnitDistance & "(" & DataWindow.Walls(0).S(StageIndex).Name
+                        ResultString(BinaryResources.GetInt(3), 0) = ResultString(BinaryResources.GetInt(3), 0) & vbCrLf & ResStrings.strUnitDistance & "(" & DataWindow.Walls(0).Stages(StageIndex).Name
                     End If
                     ResultString(BinaryResources.GetInt(2), 0) = ResStrings.strType 'Type
                     ResultString(BinaryResources.GetInt(15), 0) = ResStrings.strAll 'All

@@ -433,7 +433,7 @@ Partial Module SlopeStability2
                     str2 = "-"
 
                 Else
-                    If Project.Walls(0).S(r).CompletedAnalysis Then
+                    If Project.Walls(0).Stages(r).CompletedAnalysis Then
                         MyTable(1, l) = CStr(Me.HorizontalControllingSpans(r))
                         MyTable(2, l) = CStr(Me.VerticalControllingSpans(r))
                         MyTable(3, l) = CStr(System.Math.Round(Me.NegativeMomentCapacities(r).MomentX, 3))

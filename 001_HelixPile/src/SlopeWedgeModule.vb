@@ -109,7 +109,7 @@ Module SlopeWedgeModule
             Dim iStage As Integer = WallDesign.Find_iAtEL(solver, kVerticalStageAtWall)
             ' This is the wall force at the wedge elevation divided by the spacing. A zero Spacing
             ' gives an infinite or NaN value, not an exception.
-            Dim ta1 As Double = solver.RES.P(iStage, stageIndex) / solver.Spacing
+            Dim ta1 As Double = solver.RES.Pressure(iStage, stageIndex) / solver.Spacing
             ' A value of -1 means no trial has been accepted yet.
             kShearMin = -1
             AnchorModule.SoilReinf_SetUltSkin(design, stageIndex, codeSet, layers, boring, design.UseCustomLineMode, BinaryResources.GetInt(1) <> 0, model)
@@ -155,8 +155,8 @@ Module SlopeWedgeModule
                 Surface.Points = New GraphDrawing2.DataPoint(BinaryResources.GetInt(3) - 1) {}
                 Surface.Points(BinaryResources.GetInt(1)) = nSurf.Points(BinaryResources.GetInt(1))
                 Surface.Points(BinaryResources.GetInt(0)) = nSurf.Points(BinaryResources.GetInt(0))
-                nsss.Copy(nsss, design.Walls(BinaryResources.GetInt(1)).S(stageIndex).SoilSettings.SliceSet)
-                nsss.CopySlices(nsss, design.Walls(BinaryResources.GetInt(1)).S(stageIndex).SoilSettings.SliceSet)
+                nsss.Copy(nsss, design.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).SoilSettings.SliceSet)
+                nsss.CopySlices(nsss, design.Walls(BinaryResources.GetInt(1)).Stages(stageIndex).SoilSettings.SliceSet)
             End If
             If kFSRefMin <> BinaryResources.GetDouble(86) Then kValueOut = kFSRefMin
             Return kValueOut

@@ -86,7 +86,7 @@ Partial Module FlowBoundaryHelpers
         stabilizingFactor = codeSet.Cases(0).F_HYDgSTAB
         destabilizingFactor = codeSet.Cases(0).F_HYDgDST
         Dim surfaceLevel As Double
-        Dim unitWeight As Double = section.Walls(0).c.g
+        Dim unitWeight As Double = section.Walls(0).GroundWater.g
         unitWeight *= section.ProjectInfo.v
         Dim waterIndex As Integer
         Dim minFactor As Double
@@ -98,7 +98,7 @@ Partial Module FlowBoundaryHelpers
                     surfaceLevel = SurfaceCalculations.Y_SurfaceGeneral(stage, x, section, project)
                 Catch ex As Exception
                 End Try
-                waterLevel = Water_EL(stage, x, section, waterIndex, section.Walls(0).S(stage))
+                waterLevel = Water_EL(stage, x, section, waterIndex, section.Walls(0).Stages(stage))
                 Try
                     If waterLevel > surfaceLevel Then
                         waterPressure = (waterLevel - surfaceLevel) * unitWeight
@@ -139,8 +139,8 @@ Partial Module FlowBoundaryHelpers
 
         If minFactor <> BinaryResources.GetDouble(236) Then
             For wallIndex As Integer = 0 To section.GetNumberOfWalls()
-                section.Walls(wallIndex).S(stage).cl = minFactor
-                section.Walls(wallIndex).S(stage).cn = True
+                section.Walls(wallIndex).Stages(stage).cl = minFactor
+                section.Walls(wallIndex).Stages(stage).cn = True
             Next
         End If
 

@@ -152,9 +152,9 @@ Friend Module SlurryModule
             If bsectionindex = BinaryResources.GetInt(0) Then
                 Select Case MYSB.Windex
                     Case 0
-                        MYSB.X = Bor.Walls(BinaryResources.GetInt(1)).S(SectionORboring).RightSurface(BinaryResources.GetInt(1)).X
+                        MYSB.X = Bor.Walls(BinaryResources.GetInt(1)).Stages(SectionORboring).RightSurface(BinaryResources.GetInt(1)).X
                     Case BinaryResources.GetInt(0)
-                        MYSB.X = Bor.Walls(BinaryResources.GetInt(0)).S(SectionORboring).RightSurface(BinaryResources.GetInt(1)).X
+                        MYSB.X = Bor.Walls(BinaryResources.GetInt(0)).Stages(SectionORboring).RightSurface(BinaryResources.GetInt(1)).X
                 End Select
 
             End If
@@ -562,11 +562,11 @@ Friend Module SlurryModule
             Dim Nvar2 As Integer
             Dim ForceUnit, TetaStart, TetaEnd, Aminus, Aplus As Double
 
-            Dwater = FlowBoundaryHelpers.Water_EL(StageIndex, MYSB.X, Bor, WaterIndex, Bor.Walls(BinaryResources.GetInt(1)).S(StageIndex))
+            Dwater = FlowBoundaryHelpers.Water_EL(StageIndex, MYSB.X, Bor, WaterIndex, Bor.Walls(BinaryResources.GetInt(1)).Stages(StageIndex))
             Dwater -= MYSB.svW
             nslice = MYSB.DivisionCount
             Nvar = BinaryResources.GetInt(1)
-            GamaWater = Bor.Walls(BinaryResources.GetInt(1)).c.g * Bor.ProjectInfo.v
+            GamaWater = Bor.Walls(BinaryResources.GetInt(1)).GroundWater.g * Bor.ProjectInfo.v
             Q = MYSB.Surcharge
             Qcustom = BinaryResources.GetDouble(8)
             useCustomQ = MYSB.UseCustomQ
@@ -697,7 +697,7 @@ Friend Module SlurryModule
 
                 Uslurry = BinaryResources.GetDouble(8)
                 If MYSB.EL(i) <= Dwater Then
-                    Uslurry = Bor.Walls(BinaryResources.GetInt(1)).c.g * (Dwater - MYSB.EL(i)) * Bor.ProjectInfo.v
+                    Uslurry = Bor.Walls(BinaryResources.GetInt(1)).GroundWater.g * (Dwater - MYSB.EL(i)) * Bor.ProjectInfo.v
                 End If
 
                 SigmaVeff(i) = SigmaV(i) - Uslurry
@@ -1048,12 +1048,12 @@ Friend Module SlurryModule
             Dim SearchSettings As SlopeStability2.SlopeSearchSettings
             Dim Dslice, NormalSum As Double
 
-            Dwater = FlowBoundaryHelpers.Water_EL(StageIndex, MYSB.X, Bor, WaterIndex, Bor.Walls(BinaryResources.GetInt(1)).S(StageIndex))
+            Dwater = FlowBoundaryHelpers.Water_EL(StageIndex, MYSB.X, Bor, WaterIndex, Bor.Walls(BinaryResources.GetInt(1)).Stages(StageIndex))
             Dwater -= MYSB.svW
             nslice = MYSB.DivisionCount
             MyStageLocal = MYSB.MyStage
             Nvar = BinaryResources.GetInt(1)
-            GamaWater = Bor.Walls(BinaryResources.GetInt(1)).c.g * Bor.ProjectInfo.v
+            GamaWater = Bor.Walls(BinaryResources.GetInt(1)).GroundWater.g * Bor.ProjectInfo.v
             Q = MYSB.Surcharge
             Dim useCustomQ As Boolean = MYSB.UseCustomQ
 
@@ -1200,7 +1200,7 @@ Friend Module SlurryModule
 
                 Uslurry = BinaryResources.GetDouble(8)
                 If MYSB.EL(i) <= Dwater Then
-                    Uslurry = Bor.Walls(BinaryResources.GetInt(1)).c.g * (Dwater - MYSB.EL(i)) * Bor.ProjectInfo.v
+                    Uslurry = Bor.Walls(BinaryResources.GetInt(1)).GroundWater.g * (Dwater - MYSB.EL(i)) * Bor.ProjectInfo.v
                 End If
 
                 SigmaVeff(i) = SigmaV(i) - Uslurry
@@ -1334,7 +1334,7 @@ Friend Module SlurryModule
 
                     Xoffset = BinaryResources.GetDouble(3) / Math.Tan(Teta * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
 
-                    StageArrayUtils.Find_Line_StageIntersection(CBool(BinaryResources.GetInt(1)), SlipLine.Points(BinaryResources.GetInt(0)).X, SlipLine.Points(BinaryResources.GetInt(0)).Y, Xoffset, Bor.Walls(BinaryResources.GetInt(1)).S(MyStageLocal), SlipLine.Points(BinaryResources.GetInt(1)).X, SlipLine.Points(BinaryResources.GetInt(1)).Y)
+                    StageArrayUtils.Find_Line_StageIntersection(CBool(BinaryResources.GetInt(1)), SlipLine.Points(BinaryResources.GetInt(0)).X, SlipLine.Points(BinaryResources.GetInt(0)).Y, Xoffset, Bor.Walls(BinaryResources.GetInt(1)).Stages(MyStageLocal), SlipLine.Points(BinaryResources.GetInt(1)).X, SlipLine.Points(BinaryResources.GetInt(1)).Y)
 
                     Analysis.SetSlices(MyStageLocal, -1, Bor, CASSIE, LINES, SearchSettings, Pivot, BinaryResources.GetDouble(60), MYSB.Windex, SUclass, CBool(BinaryResources.GetInt(0)), GroundX, GroundY, Bor.UseCustomLineMode, PointA, PointB, LeftLimit, RightLimit, SlipLine, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(0)), Dslice, CBool(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), project, CBool(BinaryResources.GetInt(1)))
 

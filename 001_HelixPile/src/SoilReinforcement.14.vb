@@ -188,20 +188,20 @@ Partial Module SoilReinforcement
                 Select Case Me.Type
                     Case BinaryResources.GetInt(19)
                         If Not project.dg(Me.Index).Is_SteelGrid() Then
-                            If Not ImBrokeP1.Walls(BinaryResources.GetInt(1)).S(StageIndex).EQ_Use Then
+                            If Not ImBrokeP1.Walls(BinaryResources.GetInt(1)).Stages(StageIndex).EQ_Use Then
                                 FS = soil_parameters.Cases(BinaryResources.GetInt(1)).FS_SteelStrip_Static
                             Else
                                 FS = soil_parameters.Cases(BinaryResources.GetInt(1)).FS_SteelStrip_Eq
                             End If
                         Else
-                            If Not ImBrokeP1.Walls(BinaryResources.GetInt(1)).S(StageIndex).EQ_Use Then
+                            If Not ImBrokeP1.Walls(BinaryResources.GetInt(1)).Stages(StageIndex).EQ_Use Then
                                 FS = soil_parameters.Cases(BinaryResources.GetInt(1)).FS_SteelGrid_Static
                             Else
                                 FS = soil_parameters.Cases(BinaryResources.GetInt(1)).FS_SteelGrid_Eq
                             End If
                         End If
                     Case BinaryResources.GetInt(20) To BinaryResources.GetInt(20) + BinaryResources.GetInt(0)
-                        If Not ImBrokeP1.Walls(BinaryResources.GetInt(1)).S(StageIndex).EQ_Use Then
+                        If Not ImBrokeP1.Walls(BinaryResources.GetInt(1)).Stages(StageIndex).EQ_Use Then
                             FS = soil_parameters.Cases(BinaryResources.GetInt(1)).FS_Geosynthetics_Static
                         Else
                             FS = soil_parameters.Cases(BinaryResources.GetInt(1)).FS_Geosynthetics_Eq
@@ -211,10 +211,10 @@ Partial Module SoilReinforcement
                 Select Case Me.Type
                     Case BinaryResources.GetInt(19)
                         FS = SteelCodes.CodeRecords(ImBrokeP1.MySupportSteelCodeULT).Yield
-                        FS = ImBrokeP1.Walls(BinaryResources.GetInt(1)).S(StageIndex).ReturnTiebackSTRfactor(Me.IsPermanent, SteelCodes.CodeRecords(ImBrokeP1.SteelCodeIndex), BinaryResources.GetInt(0), project.dg(Me.Index).Fy, ImBrokeP1.ProjectInfo)
+                        FS = ImBrokeP1.Walls(BinaryResources.GetInt(1)).Stages(StageIndex).ReturnTiebackSTRfactor(Me.IsPermanent, SteelCodes.CodeRecords(ImBrokeP1.SteelCodeIndex), BinaryResources.GetInt(0), project.dg(Me.Index).Fy, ImBrokeP1.ProjectInfo)
 
                     Case BinaryResources.GetInt(20) To BinaryResources.GetInt(20) + BinaryResources.GetInt(0)
-                        FS = ImBrokeP1.Walls(BinaryResources.GetInt(1)).S(StageIndex).ez
+                        FS = ImBrokeP1.Walls(BinaryResources.GetInt(1)).Stages(StageIndex).ez
                 End Select
 
             End If

@@ -38,11 +38,11 @@ Partial Module SoilReinforcement
             If useEquivalentBoring = True Then
                 design.SurfaceLines(BinaryResources.GetInt(1)).GenerateEquivalentBoringAtX(stage, arrays.XValues(BinaryResources.GetInt(0)), design, boring, soils, project)
             End If
-            fsGeo = design.Walls(wallNumber).S(stage).LoadSettings.FS_GEO
-            If design.Walls(wallNumber).S(stage).LoadSettings.Mode > BinaryResources.GetInt(1) Then
+            fsGeo = design.Walls(wallNumber).Stages(stage).LoadSettings.FS_GEO
+            If design.Walls(wallNumber).Stages(stage).LoadSettings.Mode > BinaryResources.GetInt(1) Then
                 fsGeo = SoilReinfStageParam(stage).GeosyntheticFactorOfSafety
             End If
-            If design.Walls(wallNumber).S(stage).SoilCode_Use = True Then
+            If design.Walls(wallNumber).Stages(stage).SoilCode_Use = True Then
                 fsGeo = soilCode.Cases(BinaryResources.GetInt(1)).F_Qskin
                 If design.Supports(BinaryResources.GetInt(1)).f = True Then
                     fsGeo = soilCode.Cases(BinaryResources.GetInt(1)).F_Qskin
@@ -70,13 +70,13 @@ Partial Module SoilReinforcement
                     reductionFactor = BinaryResources.GetDouble(11)
             End Select
             wallX = design.Walls(BinaryResources.GetInt(1)).MyWall.X
-            Call SetSoilReinforcementSurchargeVal(arrays, stage, design.Walls(WallIndex).S(stage), design.Walls(WallIndex).MyWall, design, project, BinaryResources.GetDouble(9), design.Walls(WallIndex).b, WallIndex, design.Walls(WallIndex).S(stage).WaterData, soils, soilCode, BinaryResources.GetInt(1), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(9), CBool(BinaryResources.GetInt(0)), design.Walls(WallIndex).S(stage).DR_Side, CBool(BinaryResources.GetInt(0)))
+            Call SetSoilReinforcementSurchargeVal(arrays, stage, design.Walls(WallIndex).Stages(stage), design.Walls(WallIndex).MyWall, design, project, BinaryResources.GetDouble(9), design.Walls(WallIndex).Settings, WallIndex, design.Walls(WallIndex).Stages(stage).WaterData, soils, soilCode, BinaryResources.GetInt(1), CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(9), CBool(BinaryResources.GetInt(0)), design.Walls(WallIndex).Stages(stage).DR_Side, CBool(BinaryResources.GetInt(0)))
             If (effectiveWidth / Spacing > BinaryResources.GetDouble(58)) Then
                 reductionFactor = BinaryResources.GetDouble(9)
                 calc.Add_SimpleEqual(TextDecoder.Decode("", 63256), TextDecoder.Decode("", 61401), TextDecoder.Decode("", 58715), TextDecoder.Decode("", 61482))
             End If
             For node = BinaryResources.GetInt(3) To lastNode Step BinaryResources.GetInt(0)
-                waterElevation = FlowBoundaryHelpers.Water_EL(stage, arrays.XValues(node), design, waterIndex, design.Walls(BinaryResources.GetInt(1)).S(stage))
+                waterElevation = FlowBoundaryHelpers.Water_EL(stage, arrays.XValues(node), design, waterIndex, design.Walls(BinaryResources.GetInt(1)).Stages(stage))
                 porePressure = FlowBoundaryHelpers.Water_UatXYZ(stage, design, arrays.XValues(node), arrays.Widths(node), BinaryResources.GetDouble(8), design.ProjectInfo)
                 soil = UnitConversions.SoilAt_XYZ_DS(stage, arrays.XValues(node), arrays.Widths(node), design, boring, soils, soilCode, CBool(BinaryResources.GetInt(0)), useEquivalentBoring, isNail, CBool(BinaryResources.GetInt(0)), project.Slabs, project, BinaryResources.GetDouble(8))
                 surfaceY = SurfaceCalculations.Y_SurfaceGeneral(stage, arrays.XValues(node), design, project)

@@ -11,7 +11,7 @@ Partial Friend Module SoilReinforcement
             'Calculating the Uniaxial capacity of each soil reinforcement as they were laid on this stage
 
             'Select Select Structural Parameters of Reinforcement
-            With section.Walls(Me.WallIndex).S(stage)
+            With section.Walls(Me.WallIndex).Stages(stage)
 
                 Select Case .LoadSettings.Mode
                     Case 0

@@ -21,14 +21,14 @@ Partial Module SoilReinforcement
 
             Dim StageIndex As Integer = Math.Min(i, MainForm.GetNumberOfStages())
 
-            If MainForm.Walls(BinaryResources.GetInt(1)).S(StageIndex).UseWallFS Then
-                FS_STR_max = MainForm.Walls(BinaryResources.GetInt(1)).S(StageIndex).FS_STR_Wall
+            If MainForm.Walls(BinaryResources.GetInt(1)).Stages(StageIndex).UseWallFS Then
+                FS_STR_max = MainForm.Walls(BinaryResources.GetInt(1)).Stages(StageIndex).FS_STR_Wall
             End If
             If IsOverStressed Then
                 FS_STR_max = UserFS
             End If
 
-            If MainForm.Walls(BinaryResources.GetInt(1)).S(StageIndex).SoilCode_Use Or MainForm.Walls(BinaryResources.GetInt(1)).S(StageIndex).UseMultipleCodes Then
+            If MainForm.Walls(BinaryResources.GetInt(1)).Stages(StageIndex).SoilCode_Use Or MainForm.Walls(BinaryResources.GetInt(1)).Stages(StageIndex).UseMultipleCodes Then
 
                 Dim TempUserCode As New SoilCodeDefaults.SoilCodeSet
                 Call SoilCodeDefaults.Reset_SoilCode(TempUserCode)

@@ -27,8 +27,8 @@ Partial Module SoilReinforcement
             Stage2 = Math.Min(Stage1, MyProject.GetNumberOfStages)
 
             ThisIsSeismicStage = MyProject.IsSeismic(Stage1)
-            If MyProject.Walls(0).S(Stage2).UseWallFS Then
-                Fs_STR = MyProject.Walls(0).S(Stage2).FS_STR_Wall
+            If MyProject.Walls(0).Stages(Stage2).UseWallFS Then
+                Fs_STR = MyProject.Walls(0).Stages(Stage2).FS_STR_Wall
             End If
 
             If GeneralOverstress Then
@@ -47,10 +47,10 @@ Partial Module SoilReinforcement
 
             '_____________________________
             'Get Structural Overstress
-            If MyProject.Walls(0).S(Stage2).SoilCode_Use Or MyProject.Walls(0).S(Stage2).UseMultipleCodes Then
+            If MyProject.Walls(0).Stages(Stage2).SoilCode_Use Or MyProject.Walls(0).Stages(Stage2).UseMultipleCodes Then
                 Dim tempsoilcode As New SoilCodeDefaults.SoilCodeSet
                 Call SoilCodeDefaults.Reset_SoilCode(tempsoilcode)
-                Call MyProject.Return_TempUserCode(Stage1, MyProject.Walls(0).S(Stage2).SoilCode_Index, tempsoilcode)
+                Call MyProject.Return_TempUserCode(Stage1, MyProject.Walls(0).Stages(Stage2).SoilCode_Index, tempsoilcode)
 
                 FS_STR_WALL = tempsoilcode.Cases(0).F_LV
                 Overstress_STR = MyProject.ReturnSteelCheckASDOverstress(tempsoilcode.Cases(0))

@@ -37,23 +37,23 @@ Partial Module SoilReinforcement
                 Dim proInfo = DeepExcavation.ProjectInfo
                 Dim FS_GEO_0 As Double = iTbk.Slots(uBND).GeoSafetyFactor
                 Dim FSG_STR As String = " x FSgeo: " & Math.Round(FS_GEO_0, 3)
-                If DeepExcavation.Walls(0).S(k).Use_UserTiebackGEOFS = True Then
-                    FS_GEO_0 = DeepExcavation.Walls(0).S(k).FS_TiebackGEO
+                If DeepExcavation.Walls(0).Stages(k).Use_UserTiebackGEOFS = True Then
+                    FS_GEO_0 = DeepExcavation.Walls(0).Stages(k).FS_TiebackGEO
                     FSG_STR = " x FSgeoUser: " & Math.Round(FS_GEO_0, 3)
                 End If
 
-                If DeepExcavation.Walls(0).S(k).SoilCode_Use = True Then
+                If DeepExcavation.Walls(0).Stages(k).SoilCode_Use = True Then
 
-                    Q_SkinSoil = SoilCodeDefaults.Columns(DeepExcavation.Walls(0).S(k).SoilCode_Index).S(DeepExcavation.Walls(0).S(k).SoilCode_Case).F_Qskin
+                    Q_SkinSoil = SoilCodeDefaults.Columns(DeepExcavation.Walls(0).Stages(k).SoilCode_Index).S(DeepExcavation.Walls(0).Stages(k).SoilCode_Case).F_Qskin
                     FSG_STR = " x Fqskin: " & Math.Round(Q_SkinSoil, 3)
 
-                    If SoilCodeDefaults.Columns(DeepExcavation.Walls(0).S(k).SoilCode_Index).S(DeepExcavation.Walls(0).S(k).SoilCode_Case).AllowFSgeoUSER = False Then
+                    If SoilCodeDefaults.Columns(DeepExcavation.Walls(0).Stages(k).SoilCode_Index).S(DeepExcavation.Walls(0).Stages(k).SoilCode_Case).AllowFSgeoUSER = False Then
                         FS_GEO_0 = 1.65
                         FSG_STR = " x FSgeo: " & Math.Round(FS_GEO_0, 3) & " x Fqskin: " & Math.Round(Q_SkinSoil, 3)
                     End If
                 End If
 
-                If DeepExcavation.Walls(0).S(k).UseMultipleCodes = True Then
+                If DeepExcavation.Walls(0).Stages(k).UseMultipleCodes = True Then
                     If CodeSet.Cases(0).AllowFSgeoUSER = False Then
                         FS_GEO_0 = 1.65
                     End If
@@ -64,7 +64,7 @@ Partial Module SoilReinforcement
 
                 Dim MGEM_CASE_1 As String
 
-                Select Case DeepExcavation.Walls(0).S(k).TiebackStrMode
+                Select Case DeepExcavation.Walls(0).Stages(k).TiebackStrMode
 
                     Case 0
 
@@ -80,17 +80,17 @@ Partial Module SoilReinforcement
 
                     Case 1
 
-                        SliceI.PallSTR(k) = iTbk.Slots(uBND).TiebackFmax(DeepExcavation.ProjectInfo, DeepExcavation.Walls(0).S(k).FS_TiebackSTR)
+                        SliceI.PallSTR(k) = iTbk.Slots(uBND).TiebackFmax(DeepExcavation.ProjectInfo, DeepExcavation.Walls(0).Stages(k).FS_TiebackSTR)
 
                         SliceI.StageLabel2(k) = "P_all_STR: FSstr x As x FyFactor = " &
-                                           " " & Math.Round(DeepExcavation.Walls(0).S(k).FS_TiebackSTR, 3) &
+                                           " " & Math.Round(DeepExcavation.Walls(0).Stages(k).FS_TiebackSTR, 3) &
                                            " x " & Math.Round(iTbk.Slots(uBND).Afree, DeepExcavation.ProjectInfo.Precision + 2) & " x " & Math.Round(iTbk.Slots(uBND).YieldStrength, 3) &
                                             " = " & Math.Round(SliceI.PallSTR(k), 3) & " (" & DeepExcavation.ProjectInfo.Material
 
                     Case 2
 
 
-                        Dim FS_TiebackSTR As Double = DeepExcavation.Walls(0).S(k).FS_TiebackSTR
+                        Dim FS_TiebackSTR As Double = DeepExcavation.Walls(0).Stages(k).FS_TiebackSTR
                         If SteelCodes.CodeRecords(DeepExcavation.SteelCodeIndex).IsSteelAnchorCode = True AndAlso SteelCodes.CodeRecords(DeepExcavation.SteelCodeIndex).AnchorCode IsNot Nothing Then
                             FS_TiebackSTR = SteelCodes.CodeRecords(DeepExcavation.SteelCodeIndex).AnchorCode.ReturnAlphaTieback(iTbk.Slots(uBND), DeepExcavation.ProjectInfo)
                         End If
@@ -168,15 +168,15 @@ Partial Module SoilReinforcement
 
                         Combo_TAG_INFO_Main &= Combo_TAG_Main & "Assuming helical anchor...See tieback design..."
 
-                        If DeepExcavation.Walls(0).S(k).SoilCode_Use = False And DeepExcavation.Walls(0).S(k).UseMultipleCodes = False Then
+                        If DeepExcavation.Walls(0).Stages(k).SoilCode_Use = False And DeepExcavation.Walls(0).Stages(k).UseMultipleCodes = False Then
 
-                            IS1 = DeepExcavation.Walls(0).S(k).HelicalSettings.FS_HelicalShaft
-                            PsoilSTR = DeepExcavation.Walls(0).S(k).HelicalSettings.FS_HelicalBearing
+                            IS1 = DeepExcavation.Walls(0).Stages(k).HelicalSettings.FS_HelicalShaft
+                            PsoilSTR = DeepExcavation.Walls(0).Stages(k).HelicalSettings.FS_HelicalBearing
 
                             Combo_TAG_INFO_Main &= Combo_TAG_Main & "Sliding FS = " & Math.Round(IS1, 3) & "  |  Bearing FS = " & Math.Round(PsoilSTR, 3) & vbCrLf
 
-                            If DeepExcavation.Walls(0).S(k).Use_UserTiebackGEOFS Then
-                                FS_GEO_0 = DeepExcavation.Walls(0).S(k).FS_TiebackGEO
+                            If DeepExcavation.Walls(0).Stages(k).Use_UserTiebackGEOFS Then
+                                FS_GEO_0 = DeepExcavation.Walls(0).Stages(k).FS_TiebackGEO
                             End If
                         Else
                             Combo_TAG_INFO_Main &= Combo_TAG_Main & "Sliding FS = " & Math.Round(IS1, 3) & "  |  Bearing FS = " & Math.Round(PsoilSTR, 3) & vbCrLf

@@ -212,7 +212,7 @@ Partial Friend Module SoilReinforcement
                 Dim ExamineHighSeismicConfinement As Boolean
 
                 If WallsColl(iCol).ExamineHighSeismicReinfRequire = True Then
-                    If WallsColl(iCol).Walls(0).S(jCol).EQ_Use = True Then
+                    If WallsColl(iCol).Walls(0).Stages(jCol).EQ_Use = True Then
                         ExamineHighSeismicConfinement = True
                     End If
                 End If
@@ -253,10 +253,10 @@ Partial Friend Module SoilReinforcement
 
                             If WallsColl(i_LoadList).IsCalculated = True Then
 
-                                If WallsColl(i_LoadList).Walls(0).S(0).UseMultipleCodes = True Then
-                                    For iCode = 0 To WallsColl(i_LoadList).Walls(0).S(0).MultCode.Count - 1
-                                        If WallsColl(i_LoadList).Walls(0).S(0).Mult_Codes(iCode) = True Then
-                                            MatInfo = WallsColl(i_LoadList).Walls(0).S(0).MultCode(iCode).nqv
+                                If WallsColl(i_LoadList).Walls(0).Stages(0).UseMultipleCodes = True Then
+                                    For iCode = 0 To WallsColl(i_LoadList).Walls(0).Stages(0).MultCode.Count - 1
+                                        If WallsColl(i_LoadList).Walls(0).Stages(0).Mult_Codes(iCode) = True Then
+                                            MatInfo = WallsColl(i_LoadList).Walls(0).Stages(0).MultCode(iCode).nqv
                                             Exit For
                                         End If
                                     Next

@@ -79,7 +79,7 @@ Partial Module SoilReinforcement
                     sup.ResultsExist(j) = False
                     sup.AuxValue11(j) = 0
                     Dim FS_STR As Double = 0.0#
-                    If project.Walls(0).S(j).UseWallFS = True Then FS_STR = project.Walls(0).S(j).FS_STR_Wall
+                    If project.Walls(0).Stages(j).UseWallFS = True Then FS_STR = project.Walls(0).Stages(j).FS_STR_Wall
                     If limitstates Then FS_STR = FS_STR_WALE
                     sup.FS_ULT(j) = FS_STR
 
@@ -129,7 +129,7 @@ Partial Module SoilReinforcement
                     sup.UtilizationStr(j) = 0
                     sup.MomentsPrimary(j) = 0
                     Dim FS_STR As Double = 0.0#
-                    If project.Walls(0).S(j).UseWallFS = True Then FS_STR = project.Walls(0).S(j).FS_STR_Wall
+                    If project.Walls(0).Stages(j).UseWallFS = True Then FS_STR = project.Walls(0).Stages(j).FS_STR_Wall
                     If limitstates Then FS_STR = FS_STR_WALE
                     sup.FS_ULT(j) = FS_STR
 
@@ -140,7 +140,7 @@ Partial Module SoilReinforcement
 
                 Case 7
                     'Pile walls
-                    Dim stage As Integer = -project.Walls(sup.WallIndex).S(j).DR_Side
+                    Dim stage As Integer = -project.Walls(sup.WallIndex).Stages(j).DR_Side
                     Dim LAP = PileAnalysisModule.PileAnalyzer.PerformSupportPileAnalysisOneStage(project, sup, waleList, j, project.UseFE(), model, stage)
 
                     sup.PallGEO(j) = LAP.PallGEO(j)

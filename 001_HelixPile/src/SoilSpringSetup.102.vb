@@ -3,7 +3,7 @@ Module SoilSpringSetup
         'Update Support Checks
         For stg = 1 To mc.GetNumberOfStages
 
-            If mc.Walls(1).S(stg).UseMultipleCodes = False Then
+            If mc.Walls(1).Stages(stg).UseMultipleCodes = False Then
                 'Single User Code
                 'Update Console:
                 Try
@@ -17,7 +17,7 @@ Module SoilSpringSetup
                 Catch ex As Exception
 
                 End Try
-            ElseIf mc.Walls(1).S(stg).UseMultipleCodes = True Then
+            ElseIf mc.Walls(1).Stages(stg).UseMultipleCodes = True Then
                 'Multiple User Codes
                 Try
                     'Update Console
@@ -38,7 +38,7 @@ Module SoilSpringSetup
     Sub UpdateSingleSupportChecks(ByRef mc As SummaryTableBuilder.DesignSection, ByRef tb As TextBox, ByRef WallID As Integer, ByRef CurrentStage As Integer, ByRef ProgressPercent As SoilCodeDefaults.SoilCodeSet, ByRef TotalSubItems As Integer, ByRef CancelAnalysis As Boolean, ByRef Number_soil_positions As String, ByRef Number_water_positions As String, ByRef sw As FileUtilities.LogFile, ByRef Results As CountryLookup.ProjectModel, ByRef SelectedSupport As SoilReinforcement.Support)
         'Update Support Checks
         For stg = 1 To mc.GetNumberOfStages
-            If mc.Walls(1).S(stg).UseMultipleCodes = False Then
+            If mc.Walls(1).Stages(stg).UseMultipleCodes = False Then
                 'Single User Code
                 'Update Console:
                 Try
@@ -52,7 +52,7 @@ Module SoilSpringSetup
                 Catch ex As Exception
 
                 End Try
-            ElseIf mc.Walls(1).S(stg).UseMultipleCodes = True Then
+            ElseIf mc.Walls(1).Stages(stg).UseMultipleCodes = True Then
                 'Multiple User Codes
                 Try
                     'Update Console
@@ -72,7 +72,7 @@ Module SoilSpringSetup
     Public Sub ResetXMLcalcsForDS(ByRef mc As SummaryTableBuilder.DesignSection)
         For wallid = 1 To mc.GetNumberOfWalls
             For stageid = 1 To mc.GetNumberOfStages
-                mc.Walls(wallid).S(stageid).MyXML = New FormulaFormatting.FractionBuilder
+                mc.Walls(wallid).Stages(stageid).MyXML = New FormulaFormatting.FractionBuilder
             Next
         Next
     End Sub

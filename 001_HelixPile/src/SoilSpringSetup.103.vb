@@ -9,7 +9,7 @@ Partial Friend Module SoilSpringSetup
             WallSource = CType(FD.GetWallSection(0, DP), WallDesign.Wall)
             WallDesign.CopyWallSection(WallSource, WallCopy, True, True, True)
             Try
-                FD.SectionFlags(0) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(0).MyWall, FD.Walls(0).S, FD.Supports2, AutoSettings, FD.ProjectInfo, 0, FD, DesignIndex, FD.Walls(0).SupportList, WallCopy, DP, -1)
+                FD.SectionFlags(0) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(0).MyWall, FD.Walls(0).Stages, FD.Supports2, AutoSettings, FD.ProjectInfo, 0, FD, DesignIndex, FD.Walls(0).SupportList, WallCopy, DP, -1)
             Catch ex As Exception
             End Try
             Try
@@ -49,7 +49,7 @@ Partial Friend Module SoilSpringSetup
                     End If
                     GoTo RightWall
                 End Try
-                FD.SectionFlags(0) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(0).MyWall, FD.Walls(0).S, FD.Supports2, AutoSettings, FD.ProjectInfo, 0, FD, DesignIndex, FD.Walls(0).SupportList, WallCopy, DP, -1)
+                FD.SectionFlags(0) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(0).MyWall, FD.Walls(0).Stages, FD.Supports2, AutoSettings, FD.ProjectInfo, 0, FD, DesignIndex, FD.Walls(0).SupportList, WallCopy, DP, -1)
             Catch ex As Exception
             End Try
             Try
@@ -90,7 +90,7 @@ RightWall:
                 WallSource = CType(FD.GetWallSection(1, DP), WallDesign.Wall)
                 WallDesign.CopyWallSection(WallSource, WallCopy, True, True, True)
                 Try
-                    FD.SectionFlags(1) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(1).MyWall, FD.Walls(1).S, FD.Supports2, AutoSettings, FD.ProjectInfo, 1, FD, DesignIndex, FD.Walls(1).SupportList, WallCopy, DP, -1)
+                    FD.SectionFlags(1) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(1).MyWall, FD.Walls(1).Stages, FD.Supports2, AutoSettings, FD.ProjectInfo, 1, FD, DesignIndex, FD.Walls(1).SupportList, WallCopy, DP, -1)
                 Catch ex As Exception
                 End Try
                 Try
@@ -124,7 +124,7 @@ RightWall:
                         End If
                         Exit Sub
                     End Try
-                    FD.SectionFlags(1) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(1).MyWall, FD.Walls(1).S, FD.Supports2, AutoSettings, FD.ProjectInfo, 1, FD, DesignIndex, FD.Walls(1).SupportList, WallCopy, DP, -1)
+                    FD.SectionFlags(1) = WallDesign.Redesign_Wall_WithSupports(FD.Walls(1).MyWall, FD.Walls(1).Stages, FD.Supports2, AutoSettings, FD.ProjectInfo, 1, FD, DesignIndex, FD.Walls(1).SupportList, WallCopy, DP, -1)
                 Catch ex As Exception
                 End Try
                 Try
@@ -212,7 +212,7 @@ RightWall:
             If a0 = 1 Then trcT.X = B1.RightSurface(0).X
 
             Dim WaterIndex As Integer
-            trcT.WaterEL = Water_EL(i, trcT.X, FD, WaterIndex, FD.Walls(0).S(i))
+            trcT.WaterEL = Water_EL(i, trcT.X, FD, WaterIndex, FD.Walls(0).Stages(i))
             Dim bet = Math.Min(LimitEtop, B1.WallTopActive)
             Dim HW = bet - B1.WallBottomActive
             Dim hw2 = bet - Math.Min(B1.LeftSurface(B1.LeftSurface.GetUpperBound(0)).Y, B1.RightSurface(0).Y)

@@ -11,7 +11,7 @@ Partial Module SoilSpringSetup
             Dim uppercs As Integer
             Dim maxy As Double
             Dim tope As Double = csur.Top
-            Dim bottome As Double = csur.Top - csur.Length
+            Dim bottome As Double = csur.Top - csur.L
             Dim vert1 As Double = tope
             Dim vert2 As Double = bottome
             Dim yc As Double = vert1 - vert2

@@ -946,7 +946,7 @@ FEM_GroundFLow:
                                     Try
 
                                         counter = System.Math.Min(section.Walls(wallNo).MyWall.Nd,
-                                                                  section.Walls(wallNo).Settings.RES.M.GetUpperBound(GetInt(1)))
+                                                                  section.Walls(wallNo).Settings.RES.Moment.GetUpperBound(GetInt(1)))
 
                                         ReDim Preserve section.Walls(wallNo).Settings.RES.DepthValues(counter)
                                         ReDim Preserve section.Walls(wallNo).Settings.RES.ElevationValues(counter)
@@ -1051,7 +1051,7 @@ FEM_GroundFLow:
                                     Try
 
                                         counter = System.Math.Min(section.Walls(wallNo).MyWall.Nd,
-                                                                  section.Walls(wallNo).Settings.RES.M.GetUpperBound(GetInt(1)))
+                                                                  section.Walls(wallNo).Settings.RES.Moment.GetUpperBound(GetInt(1)))
 
                                         ReDim Preserve section.Walls(wallNo).Settings.RES.DepthValues(counter)
                                         ReDim Preserve section.Walls(wallNo).Settings.RES.ElevationValues(counter)

@@ -84,7 +84,7 @@ Partial Module SoilSpringSetup
             For i = 0 To MyProject.GetNumberOfWalls()
 
                 For j = 0 To MyProject.GetNumberOfStages()
-                    If MyProject.Walls(i).S(j).WaveSettings.DesignMethod > 0 Then
+                    If MyProject.Walls(i).Stages(j).WaveSettings.DesignMethod > 0 Then
                         Encastered = True
                         GoTo CodesChecked
                     End If
@@ -140,17 +140,17 @@ CodesChecked:
 
 
             If MyProject.UseConventional Then
-                CalculateLEM_WaterPressuresAndVerticalStressesAllStages(MyProject.Walls(Iw).b, MyProject, MyProject.Walls(Iw).S, MyProject.Walls(Iw).c, d_i.Borings(MyProject.BoringIndex), Results, AGS, MyProject.UseCustomLineMode, Iw, BeamPresentationMethod, MyProject.Walls(Iw).MyWall, ReportProgress, d_i)
+                CalculateLEM_WaterPressuresAndVerticalStressesAllStages(MyProject.Walls(Iw).Settings, MyProject, MyProject.Walls(Iw).Stages, MyProject.Walls(Iw).GroundWater, d_i.Borings(MyProject.BoringIndex), Results, AGS, MyProject.UseCustomLineMode, Iw, BeamPresentationMethod, MyProject.Walls(Iw).MyWall, ReportProgress, d_i)
 
 
             End If
 
 
-            SetUp_SoilSpringStrengthsDeepEX(d_i.Borings(MyProject.BoringIndex), MyProject.Walls(Iw).b, MyProject.Walls(Iw).S, MyProject.Walls(Iw).c, Results, AGS, MyProject,
+            SetUp_SoilSpringStrengthsDeepEX(d_i.Borings(MyProject.BoringIndex), MyProject.Walls(Iw).Settings, MyProject.Walls(Iw).Stages, MyProject.Walls(Iw).GroundWater, Results, AGS, MyProject,
                 False, Iw, MyProject.UseCustomLineMode, False, MyProject.Walls(Iw).MyWall, ReportProgress, d_i.Borings, d_i.Sleeves, d_i.SptRecords, d_i.CptRecords, d_i)
             If MyProject.Walls(Iw).MyWall.UseRT_Wall Then
                 Dim k As Integer = 0
-                WallStressCalculator.Place_RT_Wal_SoilP(k, d_i.Borings(MyProject.BoringIndex), MyProject.Walls(Iw).S(0), MyProject.Walls(Iw).MyWall, MyProject.Walls(Iw).NVL, Results, AGS, MyProject.ProjectInfo.UnitSystem, MyProject, MyProject.UseCustomLineMode, d_i)
+                WallStressCalculator.Place_RT_Wal_SoilP(k, d_i.Borings(MyProject.BoringIndex), MyProject.Walls(Iw).Stages(0), MyProject.Walls(Iw).MyWall, MyProject.Walls(Iw).NVL, Results, AGS, MyProject.ProjectInfo.UnitSystem, MyProject, MyProject.UseCustomLineMode, d_i)
             End If
 
             Try
@@ -164,15 +164,15 @@ CodesChecked:
                     End If
                     UnitConversions.Update_TXTbox(TextBox6, UnitConversions.ProjectName)
 
-                    SoilSpringSetup.MODIFY_WALLsprings_Change(Iw, MyProject.Walls(Iw).b, MyProject.SoilChanges, MyProject.Walls(Iw).S, MyProject.ProjectInfo.UnitSystem, Results, MyProject.ProjectInfo, d_i.Sleeves)
+                    SoilSpringSetup.MODIFY_WALLsprings_Change(Iw, MyProject.Walls(Iw).Settings, MyProject.SoilChanges, MyProject.Walls(Iw).Stages, MyProject.ProjectInfo.UnitSystem, Results, MyProject.ProjectInfo, d_i.Sleeves)
 
                 End If
             Catch e As Exception
 
             End Try
-            SoilSpringSetup.SetUp_SoilSprings_AtRest(0, MyProject.Walls(Iw).b)
+            SoilSpringSetup.SetUp_SoilSprings_AtRest(0, MyProject.Walls(Iw).Settings)
 
-            SoilSpringSetup.Reset_SoilSprings(0, MyProject.Walls(Iw).b)
+            SoilSpringSetup.Reset_SoilSprings(0, MyProject.Walls(Iw).Settings)
 
             Dim Nstages As Integer = MyProject.GetNumberOfStages()
             For i = 0 To Nstages
@@ -182,19 +182,19 @@ CodesChecked:
                         ReportProgress.WriteMSG("START Analysis on Stage " & i & " of Wall " & Iw & ", Unloaded by Design Stage " & i & ".", i, d_i)
                     End If
 
-                    MyProject.Walls(Iw).S(i).SpringIsCalculated = False
+                    MyProject.Walls(Iw).Stages(i).SpringIsCalculated = False
 
-                    CalculateStage(i, MyProject.Walls(Iw).b, MyProject.Walls(Iw).S(i), MyProject.Supports2, MyProject.Walls(Iw).S(i).WaterData, d_i.Borings(MyProject.BoringIndex), BeamPresentationMethod, Iw, Results, AGS, MyProject, TextBox6, -1, iExc, TextBox7, pBarX, CountHorHelp, MyProject.UseCustomLineMode, FormMain, False, MyProject.FootingCount, MyProject.Walls(Iw).MyWall, CType(MyProject.GetWallSection(Iw, d_i), WallDesign.Wall), ReportProgress, d_i)
+                    CalculateStage(i, MyProject.Walls(Iw).Settings, MyProject.Walls(Iw).Stages(i), MyProject.Supports2, MyProject.Walls(Iw).Stages(i).WaterData, d_i.Borings(MyProject.BoringIndex), BeamPresentationMethod, Iw, Results, AGS, MyProject, TextBox6, -1, iExc, TextBox7, pBarX, CountHorHelp, MyProject.UseCustomLineMode, FormMain, False, MyProject.FootingCount, MyProject.Walls(Iw).MyWall, CType(MyProject.GetWallSection(Iw, d_i), WallDesign.Wall), ReportProgress, d_i)
 
 
                 End If
 
 
-                If MyProject.Walls(Iw).S(i).UseMultipleCodes Then
+                If MyProject.Walls(Iw).Stages(i).UseMultipleCodes Then
                     If MyProject.UseSprings Then
-                        MyProject.Walls(Iw).S(i).Mult_CodesIsIncludedSet(Kprim, 0)
+                        MyProject.Walls(Iw).Stages(i).Mult_CodesIsIncludedSet(Kprim, 0)
                     ElseIf MyProject.UseConventional Then
-                        MyProject.Walls(Iw).S(i).Mult_CodesIsIncludedSet(Kprim, BinaryResources.GetDouble(3))
+                        MyProject.Walls(Iw).Stages(i).Mult_CodesIsIncludedSet(Kprim, BinaryResources.GetDouble(3))
                     End If
 
                 End If
@@ -316,16 +316,16 @@ CodesChecked:
 
                 For i1 = wall_iw To wall_c Step wall_step
 
-                    For it = 0 To MyProject.Walls(i1).S(st).LeftSurface.GetUpperBound(0)
+                    For it = 0 To MyProject.Walls(i1).Stages(st).LeftSurface.GetUpperBound(0)
                         Dim nc As New GraphDrawing2.DataPoint
-                        nc.X = MyProject.Walls(i1).S(st).LeftSurface(it).X
-                        nc.Y = MyProject.Walls(i1).S(st).LeftSurface(it).Y
+                        nc.X = MyProject.Walls(i1).Stages(st).LeftSurface(it).X
+                        nc.Y = MyProject.Walls(i1).Stages(st).LeftSurface(it).Y
                         S_line.Add(nc)
                     Next
 
                 Next
 
-                If MyProject.Walls(wall_iw).MyWall.UseRT_Wall AndAlso MyProject.Walls(wall_iw).S(st).fa Then
+                If MyProject.Walls(wall_iw).MyWall.UseRT_Wall AndAlso MyProject.Walls(wall_iw).Stages(st).fa Then
                     Do
 
 
@@ -350,11 +350,11 @@ CodesChecked:
 
                 For i1 = wall_iw To wall_c Step wall_step
 
-                    For it = 0 To MyProject.Walls(i1).S(st).RightSurface.GetUpperBound(0)
+                    For it = 0 To MyProject.Walls(i1).Stages(st).RightSurface.GetUpperBound(0)
                         Dim nc2 As New GraphDrawing2.DataPoint
 
-                        nc2.X = MyProject.Walls(i1).S(st).RightSurface(it).X
-                        nc2.Y = MyProject.Walls(i1).S(st).RightSurface(it).Y
+                        nc2.X = MyProject.Walls(i1).Stages(st).RightSurface(it).X
+                        nc2.Y = MyProject.Walls(i1).Stages(st).RightSurface(it).Y
 
                         S_line.Add(nc2)
 

@@ -51,13 +51,13 @@ Partial Module SoilSpringSetup
 
             Dim Anchoring As New List(Of Integer)
             Drive_Ka(SupportIndex, MSEwall, bd.DR_Side)
-            Anchoring = DM.ReturnSupportList(StageIndex, ShadedSoilMSEpressures, SupportIndex, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0, DM.Walls(StageIndex).S(SupportIndex).DR_Side)
+            Anchoring = DM.ReturnSupportList(StageIndex, ShadedSoilMSEpressures, SupportIndex, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(1) <> 0, DM.Walls(StageIndex).Stages(SupportIndex).DR_Side)
 
             If Anchoring.Count = 0 Then
             Else
 
                 Dim StrengthenAnchoring As New List(Of Integer)
-                StrengthenAnchoring = DM.ReturnSupportList(StageIndex, ShadedSoilMSEpressures, SupportIndex, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, DM.Walls(StageIndex).S(SupportIndex).DR_Side)
+                StrengthenAnchoring = DM.ReturnSupportList(StageIndex, ShadedSoilMSEpressures, SupportIndex, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, DM.Walls(StageIndex).Stages(SupportIndex).DR_Side)
 
                 If StrengthenAnchoring.Count = 0 Then
 
@@ -145,9 +145,9 @@ Partial Module SoilSpringSetup
 
                         Dim IorMSE_RTline_Method As Double
 
-                        If DM.Walls(StageIndex).S(SupportIndex).EQ_Use Then
-                            If If(DM.Walls(StageIndex).S(SupportIndex).EQ_ax = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Or
-                               If(DM.Walls(StageIndex).S(SupportIndex).EQ_ay = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Then
+                        If DM.Walls(StageIndex).Stages(SupportIndex).EQ_Use Then
+                            If If(DM.Walls(StageIndex).Stages(SupportIndex).EQ_ax = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Or
+                               If(DM.Walls(StageIndex).Stages(SupportIndex).EQ_ay = BinaryResources.GetDouble(8), 1, 0) = BinaryResources.GetInt(1) Then
 
                                 If Envelope.Cases(BinaryResources.GetInt(1)).F_EQ > BinaryResources.GetDouble(8) Then
 
@@ -156,7 +156,7 @@ Partial Module SoilSpringSetup
                                     IorMSE_RTline_Method = FmseWedge
 
                                     Kav_Eq = SeismicCalculations.EquilibriumSolver.CALC_EQ_R_MononobeEC8_RT_LINE(SupportIndex, MSE_Wall_Toe_index_Old, RTline_EQ_Surcharges, bd,
-                                                                                                              DM.Walls(StageIndex).c, DM.ProjectInfo, bd.EQ_kFlag, IorMSE_RTline_Method,
+                                                                                                              DM.Walls(StageIndex).GroundWater, DM.ProjectInfo, bd.EQ_kFlag, IorMSE_RTline_Method,
                                                                                                               eqText, TextDecoder.Decode("", 59998), BinaryResources.GetInt(1) <> 0,
                                                                                                               Nothing, DM.Walls(StageIndex).MyWall, soils)
 
@@ -174,7 +174,7 @@ Partial Module SoilSpringSetup
 
                         Dim Loaded_RG As Double = MSE_returnAverageRstiffnessGlobal(StrengthenAnchoring, DM, MSE_Sliced_Zone_Min, stabilityInfo, MSEbuilder, SupportIndex)
                         Dim Loaded_RS As Double = MSE_ReturnAverageLocalStiffness(StrengthenAnchoring, SupportIndex, MSEwall, DM, MSE_Sliced_Zone_Min, stabilityInfo, StageIndex,
-                                                                                  DM.Walls(StageIndex).S(SupportIndex).DR_Side, bd, FixLengthMSE, MSEbuilder)
+                                                                                  DM.Walls(StageIndex).Stages(SupportIndex).DR_Side, bd, FixLengthMSE, MSEbuilder)
 
                         MSEbuilder.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 61299), Math.Round(PhiG, BinaryResources.GetInt(2)), TextDecoder.Decode("", 61411))
                         MSEbuilder.Add_SimpleEqual(TextDecoder.Decode("", 59783), TextDecoder.Decode("", 62586), Math.Round(Loaded_RS, BinaryResources.GetInt(2)), TextDecoder.Decode("", 62196))
@@ -188,16 +188,16 @@ Partial Module SoilSpringSetup
                             First_Layer += BinaryResources.GetInt(0)
 
                             Dim PressEnv As New AnchorModule.PressureEnvelope
-                            PressEnv = DM.Walls(StageIndex).S(SupportIndex).CurveSettingsA.Clone()
+                            PressEnv = DM.Walls(StageIndex).Stages(SupportIndex).CurveSettingsA.Clone()
 
                             DM.Supports2(IndexOfSection).AuxValue12(SupportIndex) = BinaryResources.GetDouble(8)
                             DM.Supports2(IndexOfSection).AuxValue13(SupportIndex) = BinaryResources.GetDouble(3)
 
                             If DM.Supports2(IndexOfSection).Type = BinaryResources.GetInt(19) Then
                                 If stabilityInfo.dg(DM.Supports2(IndexOfSection).Index).Is_SteelGrid() Then
-                                    PressEnv = DM.Walls(StageIndex).S(SupportIndex).CurveSettingsC.Clone()
+                                    PressEnv = DM.Walls(StageIndex).Stages(SupportIndex).CurveSettingsC.Clone()
                                 Else
-                                    PressEnv = DM.Walls(StageIndex).S(SupportIndex).CurveSettingsB.Clone()
+                                    PressEnv = DM.Walls(StageIndex).Stages(SupportIndex).CurveSettingsB.Clone()
                                 End If
                             End If
 
@@ -217,10 +217,10 @@ Partial Module SoilSpringSetup
                                 PhiSoil = MSEwall.ActiveSpringsB(EL_Fix_anchoring).e(SupportIndex)
                                 If MSE_Wall_Toe_index_Old <= BinaryResources.GetInt(1) Then
                                     DeltaWall = MSEwall.WaterLoadAw(EL_Fix_anchoring)
-                                    SurfaceX = DM.Walls(StageIndex).S(SupportIndex).LeftSurface(DM.Walls(StageIndex).S(SupportIndex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X
+                                    SurfaceX = DM.Walls(StageIndex).Stages(SupportIndex).LeftSurface(DM.Walls(StageIndex).Stages(SupportIndex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X
                                 Else
                                     DeltaWall = MSEwall.BottomReaction(EL_Fix_anchoring)
-                                    SurfaceX = DM.Walls(StageIndex).S(SupportIndex).RightSurface(BinaryResources.GetInt(1)).X
+                                    SurfaceX = DM.Walls(StageIndex).Stages(SupportIndex).RightSurface(BinaryResources.GetInt(1)).X
                                 End If
                             Else
                                 Dim iOtherWall As Integer = WallDesign.Find_iAtEL(DM.WallResult(DM.Supports2(IndexOfSection).WallIndex).RES.EL, DM.Supports2(IndexOfSection).Elevation)
@@ -229,10 +229,10 @@ Partial Module SoilSpringSetup
                                 MSE_SetSupportKoV1svb(OtherWall, SupportIndex, DM.Supports2(IndexOfSection), iOtherWall, ForceAtSupport, KoAtSupport, SigmaAtSupport, DM.ProjectInfo, MSEbuilder)
                                 If MSE_Wall_Toe_index_Old <= BinaryResources.GetInt(1) Then
                                     DeltaWall = DM.WallResult(DM.Supports2(IndexOfSection).WallIndex).WaterLoadAw(iOtherWall)
-                                    SurfaceX = DM.Walls(DM.Supports2(IndexOfSection).WallIndex).S(SupportIndex).LeftSurface(DM.Walls(StageIndex).S(SupportIndex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X
+                                    SurfaceX = DM.Walls(DM.Supports2(IndexOfSection).WallIndex).Stages(SupportIndex).LeftSurface(DM.Walls(StageIndex).Stages(SupportIndex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X
                                 Else
                                     DeltaWall = DM.WallResult(DM.Supports2(IndexOfSection).WallIndex).BottomReaction(iOtherWall)
-                                    SurfaceX = DM.Walls(DM.Supports2(IndexOfSection).WallIndex).S(SupportIndex).RightSurface(BinaryResources.GetInt(1)).X
+                                    SurfaceX = DM.Walls(DM.Supports2(IndexOfSection).WallIndex).Stages(SupportIndex).RightSurface(BinaryResources.GetInt(1)).X
                                 End If
                             End If
 
@@ -252,11 +252,11 @@ Partial Module SoilSpringSetup
                                 SupportWall = DM.WallResult(DM.Supports2(IndexOfSection).WallIndex)
                             End If
 
-                            Dim TopLevel As Double = DM.Walls(DM.Supports2(IndexOfSection).WallIndex).S(SupportIndex).WallTopActive
+                            Dim TopLevel As Double = DM.Walls(DM.Supports2(IndexOfSection).WallIndex).Stages(SupportIndex).WallTopActive
                             If MSE_Wall_Toe_index_Old <= BinaryResources.GetInt(1) Then
-                                TopLevel = Math.Min(TopLevel, DM.Walls(DM.Supports2(IndexOfSection).WallIndex).S(SupportIndex).GetSurfaceELleft())
+                                TopLevel = Math.Min(TopLevel, DM.Walls(DM.Supports2(IndexOfSection).WallIndex).Stages(SupportIndex).GetSurfaceELleft())
                             Else
-                                TopLevel = Math.Min(TopLevel, DM.Walls(DM.Supports2(IndexOfSection).WallIndex).S(SupportIndex).GetMaxSurfaceELright())
+                                TopLevel = Math.Min(TopLevel, DM.Walls(DM.Supports2(IndexOfSection).WallIndex).Stages(SupportIndex).GetMaxSurfaceELright())
                             End If
 
                             If First_Layer = 0 Then
@@ -312,7 +312,7 @@ Partial Module SoilSpringSetup
                                 VerticalLoad = BinaryResources.GetDouble(8)
                                 LeverArm = (DM.Supports2(IndexOfSection).Lfix + DM.Supports2(IndexOfSection).Lfree) * Math.Abs(Math.Cos(GeometryHelpers.ToRadians(DM.Supports2(IndexOfSection).Angle))) / BinaryResources.GetDouble(11)
 
-                                Dim WaterEL As Double = FlowBoundaryHelpers.Water_EL(SupportIndex, SurfaceX, DM, WaterIndexA, DM.Walls(BinaryResources.GetInt(1)).S(SupportIndex))
+                                Dim WaterEL As Double = FlowBoundaryHelpers.Water_EL(SupportIndex, SurfaceX, DM, WaterIndexA, DM.Walls(BinaryResources.GetInt(1)).Stages(SupportIndex))
                                 Dim PoreU As Double = FlowBoundaryHelpers.Water_UatXYZ(SupportIndex, DM, SurfaceX, WaterEL, FixLengthMSE, DM.ProjectInfo)
 
                                 SigmaVEnd = SurfaceCalculations.SVE(stabilityInfo.Slabs, SupportIndex, SurfaceX, DM.Supports2(IndexOfSection).Elevation, WaterEL, PoreU, BoringData,
@@ -327,7 +327,7 @@ Partial Module SoilSpringSetup
                                 Dim MomentSum As Double = BinaryResources.GetDouble(8)
                                 Dim PoreStep As Double = BinaryResources.GetDouble(8)
 
-                                Dim WaterStepEL As Double = FlowBoundaryHelpers.Water_EL(SupportIndex, SurfaceX, DM, WaterIndexB, DM.Walls(BinaryResources.GetInt(1)).S(SupportIndex))
+                                Dim WaterStepEL As Double = FlowBoundaryHelpers.Water_EL(SupportIndex, SurfaceX, DM, WaterIndexB, DM.Walls(BinaryResources.GetInt(1)).Stages(SupportIndex))
                                 PoreStep = FlowBoundaryHelpers.Water_UatXYZ(SupportIndex, DM, SurfaceX, WaterStepEL, AnchorZ, DM.ProjectInfo)
 
                                 Dim PrevSigma As Double = SurfaceCalculations.SVE(stabilityInfo.Slabs, SupportIndex, SurfaceX, AnchorZ, WaterStepEL, PoreStep, BoringData,
@@ -338,7 +338,7 @@ Partial Module SoilSpringSetup
                                 For iStep As Integer = BinaryResources.GetInt(0) To StepCount Step BinaryResources.GetInt(0)
                                     Dim StepX As Double = SurfaceX + (EndX - SurfaceX) * iStep / StepCount
 
-                                    WaterStepEL = FlowBoundaryHelpers.Water_EL(SupportIndex, StepX, DM, WaterIndexB, DM.Walls(BinaryResources.GetInt(1)).S(SupportIndex))
+                                    WaterStepEL = FlowBoundaryHelpers.Water_EL(SupportIndex, StepX, DM, WaterIndexB, DM.Walls(BinaryResources.GetInt(1)).Stages(SupportIndex))
                                     PoreStep = FlowBoundaryHelpers.Water_UatXYZ(SupportIndex, DM, StepX, WaterStepEL, AnchorZ, DM.ProjectInfo)
 
                                     SigmaStep = SurfaceCalculations.SVE(stabilityInfo.Slabs, SupportIndex, StepX, AnchorZ, WaterStepEL, PoreStep, BoringData,
@@ -534,11 +534,11 @@ Partial Module SoilSpringSetup
 
                                     Dim TopEL As Double = ZoneTopLevel
                                     If DM.Supports2(IndexOfSection).WallIndex <> StageIndex Then
-                                        TopEL = DM.Walls(DM.Supports2(IndexOfSection).WallIndex).S(SupportIndex).WallTopActive
+                                        TopEL = DM.Walls(DM.Supports2(IndexOfSection).WallIndex).Stages(SupportIndex).WallTopActive
                                         If MSE_Wall_Toe_index_Old <= BinaryResources.GetInt(1) Then
-                                            TopEL = Math.Min(TopEL, DM.Walls(DM.Supports2(IndexOfSection).WallIndex).S(SupportIndex).GetSurfaceELleft())
+                                            TopEL = Math.Min(TopEL, DM.Walls(DM.Supports2(IndexOfSection).WallIndex).Stages(SupportIndex).GetSurfaceELleft())
                                         Else
-                                            TopEL = Math.Min(TopEL, DM.Walls(DM.Supports2(IndexOfSection).WallIndex).S(SupportIndex).GetMaxSurfaceELright())
+                                            TopEL = Math.Min(TopEL, DM.Walls(DM.Supports2(IndexOfSection).WallIndex).Stages(SupportIndex).GetMaxSurfaceELright())
                                         End If
                                     End If
 
@@ -880,9 +880,9 @@ Partial Module SoilSpringSetup
                         Next
 
                         If MSE_Wall_Toe_index_Old <= BinaryResources.GetInt(1) Then
-                            WallToeX = DM.Walls(StageIndex).S(SupportIndex).LeftSurface(DM.Walls(StageIndex).S(SupportIndex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X
+                            WallToeX = DM.Walls(StageIndex).Stages(SupportIndex).LeftSurface(DM.Walls(StageIndex).Stages(SupportIndex).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X
                         ElseIf MSE_Wall_Toe_index_Old = BinaryResources.GetInt(0) Then
-                            WallToeX = DM.Walls(StageIndex).S(SupportIndex).RightSurface(BinaryResources.GetInt(1)).X
+                            WallToeX = DM.Walls(StageIndex).Stages(SupportIndex).RightSurface(BinaryResources.GetInt(1)).X
                         End If
 
                         Dim BaseAngle As Double = BinaryResources.GetDouble(8)
@@ -899,11 +899,11 @@ Partial Module SoilSpringSetup
                             Dim FarX As Double
                             If MSE_Wall_Toe_index_Old <= BinaryResources.GetInt(1) Then
                                 FarX = WallToeX - BinaryResources.GetDouble(103) * MSE_Sliced_Zone_Min
-                                BaseAngle = SurfaceCalculations.SurfaceAngle_X1X2(SupportIndex, WallToeX, FarX, DM.Walls(StageIndex).S(SupportIndex), DM.Walls(StageIndex).MyWall, stabilityInfo)
+                                BaseAngle = SurfaceCalculations.SurfaceAngle_X1X2(SupportIndex, WallToeX, FarX, DM.Walls(StageIndex).Stages(SupportIndex), DM.Walls(StageIndex).MyWall, stabilityInfo)
                                 PhiBase = MSEwall.ActiveSpringsA(StrengthIndex).e(SupportIndex)
                             ElseIf MSE_Wall_Toe_index_Old = BinaryResources.GetInt(0) Then
                                 FarX = WallToeX + BinaryResources.GetDouble(103) * MSE_Sliced_Zone_Min
-                                BaseAngle = SurfaceCalculations.SurfaceAngle_X1X2(SupportIndex, WallToeX, FarX, DM.Walls(StageIndex).S(SupportIndex), DM.Walls(StageIndex).MyWall, stabilityInfo)
+                                BaseAngle = SurfaceCalculations.SurfaceAngle_X1X2(SupportIndex, WallToeX, FarX, DM.Walls(StageIndex).Stages(SupportIndex), DM.Walls(StageIndex).MyWall, stabilityInfo)
                                 PhiBase = MSEwall.PassiveSpringsA(StrengthIndex).e(SupportIndex)
                             End If
                         End If

@@ -66,7 +66,7 @@ Partial Module SoilSpringSetup
 
             sliceHeight = (topElevation - bottomElevation) / sliceCount
 
-            waterElevationAtWall = FlowBoundaryHelpers.Water_EL(stageIndex, options, xWall, wall.X, section.Walls(0).S(stageIndex))
+            waterElevationAtWall = FlowBoundaryHelpers.Water_EL(stageIndex, options, xWall, wall.X, section.Walls(0).Stages(stageIndex))
 
             elevations(0) = topElevation
             For index = 0 To sliceCount

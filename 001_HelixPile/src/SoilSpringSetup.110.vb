@@ -172,11 +172,11 @@ Partial Module SoilSpringSetup
                 End If
 
 
-                Dim whichSurcharge As Double = DEEPOBJ.Walls(DEEPOBJ.Supports2(El).WallIndex).S(iSTAGE).WallTopActive
+                Dim whichSurcharge As Double = DEEPOBJ.Walls(DEEPOBJ.Supports2(El).WallIndex).Stages(iSTAGE).WallTopActive
                 If iSide <= BinaryResources.GetInt(1) Then
-                    whichSurcharge = Math.Min(whichSurcharge, DEEPOBJ.Walls(DEEPOBJ.Supports2(El).WallIndex).S(iSTAGE).GetSurfaceELleft())
+                    whichSurcharge = Math.Min(whichSurcharge, DEEPOBJ.Walls(DEEPOBJ.Supports2(El).WallIndex).Stages(iSTAGE).GetSurfaceELleft())
                 Else
-                    whichSurcharge = Math.Min(whichSurcharge, DEEPOBJ.Walls(DEEPOBJ.Supports2(El).WallIndex).S(iSTAGE).GetMaxSurfaceELright())
+                    whichSurcharge = Math.Min(whichSurcharge, DEEPOBJ.Walls(DEEPOBJ.Supports2(El).WallIndex).Stages(iSTAGE).GetMaxSurfaceELright())
                 End If
 
 

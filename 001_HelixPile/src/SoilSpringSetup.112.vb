@@ -82,7 +82,7 @@ Partial Module SoilSpringSetup
                     End If
                 End If
                 Dim SX As Double = Calculate_SX3D_AtPoint(CoordY, PLE.FoundationElements, PLE.Footings, Project.LineLoads, Project.Surcharges, MSE_RL.xp(i), Project.MyWall(CoordX).Y, MSE_RL.yp(i), _
-                                                    MSE_RL.v(i), Project.Walls(CoordStringer).S(CoordY), Loads, Project, DfCOS, DefBeta, Layering, Side, SurchargeIndex, ShowSurchargeCalcResults, RDefault, _
+                                                    MSE_RL.v(i), Project.Walls(CoordStringer).Stages(CoordY), Loads, Project, DfCOS, DefBeta, Layering, Side, SurchargeIndex, ShowSurchargeCalcResults, RDefault, _
                                                     CBool(BinaryResources.GetInt(1)), UseIrregularSurcharge, PLE, BinaryResources.GetInt(1))
                 SX = Math.Max(-SX * BC, BinaryResources.GetDouble(8))
                 MSE_RL.qx(i, CoordY) = SX
@@ -120,7 +120,7 @@ Partial Module SoilSpringSetup
                 Dim XDIS As Double = BinaryResources.GetDouble(11) * DistFromCrest / MSE_RL.np
                 Dim Gsb3D As Double = SurfaceCalculations.AverageSurfaceAngle_X1X2(CoordY, MSE_RL.xp(BinaryResources.GetInt(1)), DistFromCrest, MSE_3DModel, Project.Walls(CoordX).MyWall, PLE, XDIS)
                 Gsb3D *= Side
-                PD_Eq = SeismicCalculations.EquilibriumSolver.CALC_EQ_R_MononobeEC8_RT_LINE(CoordY, Side, MSE_RL, MSE_3DModel, Project.Walls(CoordX).c, Project.ProjectInfo, MSE_3DModel.EQ_kFlag, Gsb3D, EQ_Calc, _
+                PD_Eq = SeismicCalculations.EquilibriumSolver.CALC_EQ_R_MononobeEC8_RT_LINE(CoordY, Side, MSE_RL, MSE_3DModel, Project.Walls(CoordX).GroundWater, Project.ProjectInfo, MSE_3DModel.EQ_kFlag, Gsb3D, EQ_Calc, _
                                                 TextDecoder.Decode("", 63342), CBool(BinaryResources.GetInt(1)), Nothing, Project.Walls(CoordX).MyWall, physicalProperties)
                 clsDoc.Add_SimpleEqual("Pdae", "Pdae", Math.Round(PD_Eq, SliceN), Options.Pigment & TextDecoder.Decode("", 62444))
                 clsDoc.Add_SimpleEqual("F.S.eq", "F.S.eq", Math.Round(Layering.Cases(BinaryResources.GetInt(1)).F_EQ, BinaryResources.GetInt(2)), "Design Seismic FS")
@@ -178,7 +178,7 @@ Partial Module SoilSpringSetup
                 RT_WedgeLine.gd(i) = Ru.UnitWeightDry
                 RT_WedgeLine.gt(i) = Ru.UnitWeightTotal
 
-                FlowBoundaryHelpers.Water_EL(CoordY, Water, RT_WedgeLine.xp(i), Project.MyWall(CoordX).X, Project.Walls(BinaryResources.GetInt(1)).S(CoordY))
+                FlowBoundaryHelpers.Water_EL(CoordY, Water, RT_WedgeLine.xp(i), Project.MyWall(CoordX).X, Project.Walls(BinaryResources.GetInt(1)).Stages(CoordY))
                 RT_WedgeLine.up(i, CoordY) = FlowBoundaryHelpers.Water_UatXYZ(CoordY, Water, Project.MyWall(CoordX), MSE_3DModel, MSE_3DModel, RT_WedgeLine.xp(i), RT_WedgeLine.yp(i), BinaryResources.GetDouble(8), Project.ProjectInfo.UnitSystem, Project.ProjectInfo, Project, Loads, PLE)
                 RT_WedgeLine.sve(i, CoordY) = SurfaceCalculations.SVE_QUICK(CoordY, RT_WedgeLine.xp(i), RT_WedgeLine.yp(i), BoringAtLine, physicalProperties, Project, CBool(BinaryResources.GetInt(0)), Layering, PLE)
             Next

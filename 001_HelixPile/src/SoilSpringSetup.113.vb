@@ -210,7 +210,7 @@ Partial Friend Module SoilSpringSetup
                     ReturnLine.gt(i) = SoilAtThisBoring.UnitWeightTotal
                     ReturnLine.v(i) = SoilAtThisBoring.PoissonRatio
 
-                    Dim WaterLevel As Double = FlowBoundaryHelpers.Water_EL(s, PH, ReturnLine.xp(i), MyWall.MyWall(WallIndex).X, MyWall.Walls(0).S(s))
+                    Dim WaterLevel As Double = FlowBoundaryHelpers.Water_EL(s, PH, ReturnLine.xp(i), MyWall.MyWall(WallIndex).X, MyWall.Walls(0).Stages(s))
                     ReturnLine.up(i, s) = FlowBoundaryHelpers.Water_UatXYZ(s, PH, MyWall.MyWall(WallIndex), MyStage, MyStage, ReturnLine.xp(i), ReturnLine.yp(i), 0, MyWall.ProjectInfo.UnitSystem, MyWall.ProjectInfo, MyWall, MyLine,
                     MyProject)
                     ReturnLine.sve(i, s) = SurfaceCalculations.SVE_QUICK(s, ReturnLine.xp(i), ReturnLine.yp(i), myboring, GLOBAL_WallObject, MyWall, True, UserSoilOption, MyProject)
@@ -261,7 +261,7 @@ Partial Friend Module SoilSpringSetup
                                 End If
                             End If
                             Dim NewVall As Double = Calculate_SX3D_AtPoint(s, MyProject.FoundationElements, MyProject.Footings, MyWall.LineLoads,
-                                MyWall.Surcharges, ReturnLine.xp(ih), MyWall.MyWall(UseWall).Y, ReturnLine.yp(ih), ReturnLine.v(ih), MyWall.Walls(UseWall).S(s), MyLine, MyWall, iadd, myangle,
+                                MyWall.Surcharges, ReturnLine.xp(ih), MyWall.MyWall(UseWall).Y, ReturnLine.yp(ih), ReturnLine.v(ih), MyWall.Walls(UseWall).Stages(s), MyLine, MyWall, iadd, myangle,
                                 UserSoilOption, WallSide, PointsUsed, Extend, WidthBetweenBoring, False, QXFlag, MyProject, 0)
 
                             ReturnLine.qx(ih, s) = Math.Max(-NewVall * LoopDivision, 0)

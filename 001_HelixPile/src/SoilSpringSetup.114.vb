@@ -133,7 +133,7 @@ Partial Module SoilSpringSetup
                     End If
                 End If
 
-                dR = Calculate_SX3D_AtPoint(ProjectID, PD.FoundationElements, PD.Footings, Project.LineLoads, Project.Surcharges, Blank_RT.xp(dPi), Project.MyWall(Wall_Index).Y, Blank_RT.yp(dPi), Blank_RT.v(dPi), Project.Walls(SeeWall).S(ProjectID), Solver, Project, Kak_Wall, Theta, LG, Wall_MSEside, Stage, kh_is_Zero, kh, BinaryResources.GetInt(1) <> 0, SxFlag, PD, BinaryResources.GetInt(1))
+                dR = Calculate_SX3D_AtPoint(ProjectID, PD.FoundationElements, PD.Footings, Project.LineLoads, Project.Surcharges, Blank_RT.xp(dPi), Project.MyWall(Wall_Index).Y, Blank_RT.yp(dPi), Blank_RT.v(dPi), Project.Walls(SeeWall).Stages(ProjectID), Solver, Project, Kak_Wall, Theta, LG, Wall_MSEside, Stage, kh_is_Zero, kh, BinaryResources.GetInt(1) <> 0, SxFlag, PD, BinaryResources.GetInt(1))
 
 
                 dR = Math.Max(-dR * Pi_Prev, BinaryResources.GetDouble(8))
@@ -200,7 +200,7 @@ Partial Module SoilSpringSetup
 
                 Dim Community_Theta As Double = CDbl(SurfaceCalculations.AverageSurfaceAngle_X1X2(ProjectID, Blank_RT.xp(BinaryResources.GetInt(1)), QL2_QAE, MSE, Project.Walls(Wall_Index).MyWall, PD, Community_T))
 
-                EQ_MyPiAE = SeismicCalculations.EquilibriumSolver.CALC_EQ_R_MononobeEC8_RT_LINE(ProjectID, Wall_MSEside, Blank_RT, MSE, Project.Walls(Wall_Index).c, Project.ProjectInfo, MSE.EQ_kFlag, Community_Theta, kRN, TextDecoder.Decode("", 57494), BinaryResources.GetInt(1) <> 0, Nothing, Project.Walls(Wall_Index).MyWall, SoilLayers)
+                EQ_MyPiAE = SeismicCalculations.EquilibriumSolver.CALC_EQ_R_MononobeEC8_RT_LINE(ProjectID, Wall_MSEside, Blank_RT, MSE, Project.Walls(Wall_Index).GroundWater, Project.ProjectInfo, MSE.EQ_kFlag, Community_Theta, kRN, TextDecoder.Decode("", 57494), BinaryResources.GetInt(1) <> 0, Nothing, Project.Walls(Wall_Index).MyWall, SoilLayers)
 
                 MSE_RTline_FX_MOM_FromValues(Blank_RT, ProjectID, BinaryResources.GetInt(1), RT_Z, EQR_MyPiAE, RT_Z_Offset, Blank_RT.EQx)
 

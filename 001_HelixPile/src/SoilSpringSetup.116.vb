@@ -207,7 +207,7 @@ Partial Module SoilSpringSetup
                                 cloneSurchargeList(i).X2 = xmvcS0
                         End Select
                     Next
-                    StageArrayUtils.Recheck_SurchargeXY(cloneSurchargeList, supRegions.ProjectInfo, supRegions.Walls(index_DesRegion).S(mvcSupport), supRegions, CountryLookup.Project3D)
+                    StageArrayUtils.Recheck_SurchargeXY(cloneSurchargeList, supRegions.ProjectInfo, supRegions.Walls(index_DesRegion).Stages(mvcSupport), supRegions, CountryLookup.Project3D)
                 End If
 
                 ' The same builder collects the sliding formula text and is passed on to the

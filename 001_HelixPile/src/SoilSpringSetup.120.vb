@@ -236,7 +236,7 @@ Partial Module SoilSpringSetup
 
                 ph = SteppedWalls_ImpactFactor( _
                     iStageRight, DesignSets.Walls(WallLeft).MyWall, DesignSets.Walls(WallRight).MyWall, _
-                    DesignSets.Walls(WallLeft).S(iStageRight), DesignSets.Walls(WallRight).S(iStageRight), _
+                    DesignSets.Walls(WallLeft).Stages(iStageRight), DesignSets.Walls(WallRight).Stages(iStageRight), _
                     WriteToLogFile, msg, specialmessage, False, SpecMsg, e6.GeneralInfo)
 
                 If WriteToLogFile And ph > 0 Then
@@ -245,12 +245,12 @@ Partial Module SoilSpringSetup
                     End If
                     ErrorStage(iStageRight) = WallLeft
 
-                    DesignSets.Walls(WallRight).S(iStageRight).SpringIsCalculated = False
-                    If DesignSets.Walls(WallRight).S(iStageRight).UseMultipleCodes Then
+                    DesignSets.Walls(WallRight).Stages(iStageRight).SpringIsCalculated = False
+                    If DesignSets.Walls(WallRight).Stages(iStageRight).UseMultipleCodes Then
                         If DesignSets.UseSprings Then
-                            DesignSets.Walls(WallRight).S(iStageRight).Mult_CodesIsIncludedSet(i, 0)
+                            DesignSets.Walls(WallRight).Stages(iStageRight).Mult_CodesIsIncludedSet(i, 0)
                         ElseIf DesignSets.UseConventional Then
-                            DesignSets.Walls(WallRight).S(iStageRight).Mult_CodesIsIncludedSet(i, 3)
+                            DesignSets.Walls(WallRight).Stages(iStageRight).Mult_CodesIsIncludedSet(i, 3)
                         End If
                     End If
                 End If
@@ -259,13 +259,13 @@ Partial Module SoilSpringSetup
                     If Not e5 Is Nothing Then
                         e5.WriteMSG(msg)
                     End If
-                    DesignSets.Walls(WallLeft).S(iStageRight).SpringIsCalculated = False
+                    DesignSets.Walls(WallLeft).Stages(iStageRight).SpringIsCalculated = False
                     ErrorStage(iStageRight) = WallRight
-                    If DesignSets.Walls(WallLeft).S(iStageRight).UseMultipleCodes Then
+                    If DesignSets.Walls(WallLeft).Stages(iStageRight).UseMultipleCodes Then
                         If DesignSets.UseSprings Then
-                            DesignSets.Walls(WallLeft).S(iStageRight).Mult_CodesIsIncludedSet(i, 0)
+                            DesignSets.Walls(WallLeft).Stages(iStageRight).Mult_CodesIsIncludedSet(i, 0)
                         ElseIf DesignSets.UseConventional Then
-                            DesignSets.Walls(WallLeft).S(iStageRight).Mult_CodesIsIncludedSet(i, 3)
+                            DesignSets.Walls(WallLeft).Stages(iStageRight).Mult_CodesIsIncludedSet(i, 3)
                         End If
                     End If
 

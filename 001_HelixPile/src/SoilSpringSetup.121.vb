@@ -84,7 +84,7 @@ Partial Module SoilSpringSetup
             MyStageAnalysis.RES.Rowe = BinaryResources.GetDouble(8)
             MyStageAnalysis.RES.Rowa = BinaryResources.GetDouble(8)
 
-            Dim ms As Integer = MyStageAnalysis.RES.M.GetUpperBound(BinaryResources.GetInt(1))
+            Dim ms As Integer = MyStageAnalysis.RES.Moment.GetUpperBound(BinaryResources.GetInt(1))
 
             MyStageAnalysis.RES.ail = New Double(ms) {}
             MyStageAnalysis.RES.ajl = New Double(ms) {}
@@ -135,27 +135,27 @@ Partial Module SoilSpringSetup
                 If myResults.STAT_Use Then
 
                     'Do not calculate  after failure stage.
-                    If myResults.UseSprings And myResults.Walls(BinaryResources.GetInt(1)).S(i).IsWaterRise Then
+                    If myResults.UseSprings And myResults.Walls(BinaryResources.GetInt(1)).Stages(i).IsWaterRise Then
                         SkipNodes = True
                     End If
 
                 End If
 
                 If Not SkipNodes Then
-                    For k = BinaryResources.GetInt(1) To Math.Min(MyStageAnalysis.RES.M.GetUpperBound(BinaryResources.GetInt(1)), MyStageAnalysis.RES.ail.GetUpperBound(BinaryResources.GetInt(1)))
+                    For k = BinaryResources.GetInt(1) To Math.Min(MyStageAnalysis.RES.Moment.GetUpperBound(BinaryResources.GetInt(1)), MyStageAnalysis.RES.ail.GetUpperBound(BinaryResources.GetInt(1)))
 
                         'M and V are not defined for the current phase if M=EMPTY and V=EMPTY...
                         If MyStageAnalysis.RES.NotDefined(k, i) = False Then
 
                             Try
-                                MyStageAnalysis.RES.ail(k) = Math.Max(MyStageAnalysis.RES.ail(k), MyStageAnalysis.RES.M(k, i))
+                                MyStageAnalysis.RES.ail(k) = Math.Max(MyStageAnalysis.RES.ail(k), MyStageAnalysis.RES.Moment(k, i))
                                 If MyStageAnalysis.RES.ail(k) > Math.Abs(MyStageAnalysis.RES.aifc) Then
                                     MyStageAnalysis.RES.DPAIMPlus = k
                                     MyStageAnalysis.RES.aifc = -MyStageAnalysis.RES.ail(k)
                                     MyStageAnalysis.RES.lns = i
                                 End If
 
-                                MyStageAnalysis.RES.ajl(k) = Math.Min(MyStageAnalysis.RES.ajl(k), MyStageAnalysis.RES.M(k, i))
+                                MyStageAnalysis.RES.ajl(k) = Math.Min(MyStageAnalysis.RES.ajl(k), MyStageAnalysis.RES.Moment(k, i))
                                 If MyStageAnalysis.RES.ajl(k) < -MyStageAnalysis.RES.ail1 Then
                                     MyStageAnalysis.RES.ail1 = -MyStageAnalysis.RES.ajl(k)
                                     MyStageAnalysis.RES.dpj1 = k
@@ -167,35 +167,35 @@ Partial Module SoilSpringSetup
                                 MyStageAnalysis.AtRestTerms(k) = Math.Min(MyStageAnalysis.AtRestTerms(k), MyStageAnalysis.DisplacementDx(k, i))
 
                                 'RESULTS NEW CODE
-                                If MyStageAnalysis.RES.AIMLPLUS(i) < -MyStageAnalysis.RES.M(k, i) Then
-                                    MyStageAnalysis.RES.AIMLPLUS(i) = -MyStageAnalysis.RES.M(k, i)
+                                If MyStageAnalysis.RES.AIMLPLUS(i) < -MyStageAnalysis.RES.Moment(k, i) Then
+                                    MyStageAnalysis.RES.AIMLPLUS(i) = -MyStageAnalysis.RES.Moment(k, i)
                                 End If
 
-                                If MyStageAnalysis.RES.AIML11(i) > -MyStageAnalysis.RES.M(k, i) Then
-                                    MyStageAnalysis.RES.AIML11(i) = -MyStageAnalysis.RES.M(k, i)
+                                If MyStageAnalysis.RES.AIML11(i) > -MyStageAnalysis.RES.Moment(k, i) Then
+                                    MyStageAnalysis.RES.AIML11(i) = -MyStageAnalysis.RES.Moment(k, i)
                                 End If
 
 
-                                MyStageAnalysis.RES.aivm(k) = Math.Max(MyStageAnalysis.RES.aivm(k), MyStageAnalysis.RES.VI(k, i))
-                                MyStageAnalysis.RES.ajvm(k) = Math.Max(MyStageAnalysis.RES.ajvm(k), MyStageAnalysis.RES.VJ(k, i))
+                                MyStageAnalysis.RES.aivm(k) = Math.Max(MyStageAnalysis.RES.aivm(k), MyStageAnalysis.RES.ShearI(k, i))
+                                MyStageAnalysis.RES.ajvm(k) = Math.Max(MyStageAnalysis.RES.ajvm(k), MyStageAnalysis.RES.ShearJ(k, i))
 
                                 If MyStageAnalysis.RES.aif < MyStageAnalysis.RES.aivm(k) Or MyStageAnalysis.RES.aif < MyStageAnalysis.RES.ajvm(k) Then
                                     MyStageAnalysis.RES.aif = Math.Max(MyStageAnalysis.RES.aif, MyStageAnalysis.RES.ajvm(k))
                                     MyStageAnalysis.RES.aif = Math.Max(MyStageAnalysis.RES.aif, MyStageAnalysis.RES.aivm(k))
                                 End If
-                                MyStageAnalysis.RES.aivl(k) = Math.Min(MyStageAnalysis.RES.aivl(k), MyStageAnalysis.RES.VI(k, i))
-                                MyStageAnalysis.RES.ajvl(k) = Math.Min(MyStageAnalysis.RES.ajvl(k), MyStageAnalysis.RES.VJ(k, i))
+                                MyStageAnalysis.RES.aivl(k) = Math.Min(MyStageAnalysis.RES.aivl(k), MyStageAnalysis.RES.ShearI(k, i))
+                                MyStageAnalysis.RES.ajvl(k) = Math.Min(MyStageAnalysis.RES.ajvl(k), MyStageAnalysis.RES.ShearJ(k, i))
 
                                 If MyStageAnalysis.RES.ajf > MyStageAnalysis.RES.aivl(k) Or MyStageAnalysis.RES.ajf > MyStageAnalysis.RES.ajvl(k) Then
                                     MyStageAnalysis.RES.ajf = Math.Min(MyStageAnalysis.RES.ajf, MyStageAnalysis.RES.ajvl(k))
                                     MyStageAnalysis.RES.ajf = Math.Min(MyStageAnalysis.RES.ajf, MyStageAnalysis.RES.aivl(k))
                                 End If
 
-                                MyStageAnalysis.RES.Aiml(i) = Math.Max(MyStageAnalysis.RES.VI(k, i), MyStageAnalysis.RES.Aiml(i))
-                                MyStageAnalysis.RES.Aiml(i) = Math.Max(MyStageAnalysis.RES.VJ(k, i), MyStageAnalysis.RES.Aiml(i))
+                                MyStageAnalysis.RES.Aiml(i) = Math.Max(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.Aiml(i))
+                                MyStageAnalysis.RES.Aiml(i) = Math.Max(MyStageAnalysis.RES.ShearJ(k, i), MyStageAnalysis.RES.Aiml(i))
 
-                                MyStageAnalysis.RES.Ajml(i) = Math.Min(MyStageAnalysis.RES.VI(k, i), MyStageAnalysis.RES.Ajml(i))
-                                MyStageAnalysis.RES.Ajml(i) = Math.Min(MyStageAnalysis.RES.VJ(k, i), MyStageAnalysis.RES.Ajml(i))
+                                MyStageAnalysis.RES.Ajml(i) = Math.Min(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.Ajml(i))
+                                MyStageAnalysis.RES.Ajml(i) = Math.Min(MyStageAnalysis.RES.ShearJ(k, i), MyStageAnalysis.RES.Ajml(i))
                             Catch ex As Exception
                                 If Not MseCalculator.IsEnabled Then
                                     If ThereIsMoment Then
@@ -215,8 +215,8 @@ Partial Module SoilSpringSetup
                                 MyStageAnalysis.StageAj = i
                             End If
                             'ΤΑΣΕΙΣ ΘΛΙΨΗΣ
-                            MyStageAnalysis.RES.PAKFAIMAX(i) = Math.Max(MyStageAnalysis.RES.P(k, i), MyStageAnalysis.RES.PAKFAIMAX(i))
-                            MyStageAnalysis.RES.PAKFSLIPMAX(i) = Math.Max(MyStageAnalysis.RES.P(k, i), MyStageAnalysis.RES.PAKFSLIPMAX(i))
+                            MyStageAnalysis.RES.PAKFAIMAX(i) = Math.Max(MyStageAnalysis.RES.Pressure(k, i), MyStageAnalysis.RES.PAKFAIMAX(i))
+                            MyStageAnalysis.RES.PAKFSLIPMAX(i) = Math.Max(MyStageAnalysis.RES.Pressure(k, i), MyStageAnalysis.RES.PAKFSLIPMAX(i))
                             MyStageAnalysis.RES.STAGEKPAL(i) = Math.Max(MyStageAnalysis.RES.T1(k, i), MyStageAnalysis.RES.STAGEKPAL(i))
                             MyStageAnalysis.RES.STAGEKMIN(i) = Math.Min(MyStageAnalysis.RES.T1(k, i), MyStageAnalysis.RES.STAGEKMIN(i))
                             MyStageAnalysis.RES.STAGEKPAL(i) = Math.Max(MyStageAnalysis.RES.T2(k, i), MyStageAnalysis.RES.STAGEKPAL(i))
@@ -269,12 +269,12 @@ Partial Module SoilSpringSetup
                 For i = BinaryResources.GetInt(1) To Last_Stage
                     'REPORT VALUES FOR EVERY STAGE THAT THE WATER HAS RAISED.
                     If MyListDisplacements(i).IsWaterAffected Then
-                        For k = BinaryResources.GetInt(1) To MyStageAnalysis.RES.M.GetUpperBound(BinaryResources.GetInt(1))
+                        For k = BinaryResources.GetInt(1) To MyStageAnalysis.RES.Moment.GetUpperBound(BinaryResources.GetInt(1))
 
                             If Not MyStageAnalysis.RES.NotDefined(k, i) Then
-                                Dim WALLMpl As Double = Math.Max(MyStageAnalysis.RES.M(k, i), BinaryResources.GetDouble(8))
+                                Dim WALLMpl As Double = Math.Max(MyStageAnalysis.RES.Moment(k, i), BinaryResources.GetDouble(8))
 
-                                Dim WALLMjn As Double = Math.Max(-MyStageAnalysis.RES.M(k, i), BinaryResources.GetDouble(8))
+                                Dim WALLMjn As Double = Math.Max(-MyStageAnalysis.RES.Moment(k, i), BinaryResources.GetDouble(8))
 
                                 WALLMd = MyStageAnalysis.RES.MDReinf(k, i)
                                 WALLMc = MyStageAnalysis.RES.Mubil(k, i)
@@ -403,22 +403,22 @@ Partial Module SoilSpringSetup
 
                     'REPORT VALUES FOR EVERY STAGE THAT THE WATER HAS RAISED.
                     If MyListDisplacements(i).IsWaterAffected Then
-                        For k = BinaryResources.GetInt(1) To MyStageAnalysis.RES.M.GetUpperBound(BinaryResources.GetInt(1))
+                        For k = BinaryResources.GetInt(1) To MyStageAnalysis.RES.Moment.GetUpperBound(BinaryResources.GetInt(1))
 
                             If Not MyStageAnalysis.RES.NotDefined(k, i) Then
 
-                                Dim WALLVImin As Double = Math.Min(MyStageAnalysis.RES.VI(k, i), MyStageAnalysis.RES.VJ(k, i))
-                                Dim WALLVJmax As Double = Math.Max(MyStageAnalysis.RES.VI(k, i), MyStageAnalysis.RES.VJ(k, i))
+                                Dim WALLVImin As Double = Math.Min(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.ShearJ(k, i))
+                                Dim WALLVJmax As Double = Math.Max(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.ShearJ(k, i))
                                 WALLVImin = Math.Min(BinaryResources.GetDouble(8), WALLVImin)
                                 WALLVJmax = Math.Max(BinaryResources.GetDouble(8), WALLVJmax)
 
                                 If Double.IsNaN(WALLVImin) Then
                                     WALLVImin = BinaryResources.GetDouble(8)
-                                    MyStageAnalysis.RES.VI(k, i) = BinaryResources.GetDouble(8)
+                                    MyStageAnalysis.RES.ShearI(k, i) = BinaryResources.GetDouble(8)
                                 End If
                                 If Double.IsNaN(WALLVJmax) Then
                                     WALLVJmax = BinaryResources.GetDouble(8)
-                                    MyStageAnalysis.RES.VI(k, i) = BinaryResources.GetDouble(8)
+                                    MyStageAnalysis.RES.ShearI(k, i) = BinaryResources.GetDouble(8)
                                 End If
 
                                 WALLVId = MyStageAnalysis.RES.Vid(k, i)
@@ -524,15 +524,15 @@ Partial Module SoilSpringSetup
 
                         If MyStageAnalysis.RES.STAGEKMINMSPART3D(i) > MyStageAnalysis.RES.M3D(k, i) Then MyStageAnalysis.RES.STAGEKMINMSPART3D(i) = MyStageAnalysis.RES.M3D(k, i)
 
-                        MyStageAnalysis.RES.STAGEWALLMRATIO3D(i) = Math.Max(MyStageAnalysis.RES.VI(k, i), MyStageAnalysis.RES.STAGEWALLMRATIO3D(i))
+                        MyStageAnalysis.RES.STAGEWALLMRATIO3D(i) = Math.Max(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.STAGEWALLMRATIO3D(i))
 
 
-                        MyStageAnalysis.RES.STAGEWALLMRATIO3D(i) = Math.Max(MyStageAnalysis.RES.VJ(k, i), MyStageAnalysis.RES.STAGEWALLMRATIO3D(i))
+                        MyStageAnalysis.RES.STAGEWALLMRATIO3D(i) = Math.Max(MyStageAnalysis.RES.ShearJ(k, i), MyStageAnalysis.RES.STAGEWALLMRATIO3D(i))
 
 
-                        MyStageAnalysis.RES.STAGEWALLJ3D(i) = Math.Min(MyStageAnalysis.RES.VI(k, i), MyStageAnalysis.RES.STAGEWALLJ3D(i))
+                        MyStageAnalysis.RES.STAGEWALLJ3D(i) = Math.Min(MyStageAnalysis.RES.ShearI(k, i), MyStageAnalysis.RES.STAGEWALLJ3D(i))
 
-                        MyStageAnalysis.RES.STAGEWALLJ3D(i) = Math.Min(MyStageAnalysis.RES.VJ(k, i), MyStageAnalysis.RES.STAGEWALLJ3D(i))
+                        MyStageAnalysis.RES.STAGEWALLJ3D(i) = Math.Min(MyStageAnalysis.RES.ShearJ(k, i), MyStageAnalysis.RES.STAGEWALLJ3D(i))
                     Next
                 Next
             End If

@@ -223,7 +223,7 @@ Partial Friend Module SoilSpringSetup
                             If LoadCase = 3 Then ApplyKa = True
                             If LoadCase = 5 Then SH_get = False
 
-                            StripSurcharges_ApplyFromVerticalStressAndKa(def, ba, bb, bu, a, bu.Walls(0).S(0).STRIP_BETA, Surch, SH_get, ApplyKa, SoilCodeDefaults.Columns(0), Only_SH, StripSurcharges, sfrm, LoadCase, Design)
+                            StripSurcharges_ApplyFromVerticalStressAndKa(def, ba, bb, bu, a, bu.Walls(0).Stages(0).STRIP_BETA, Surch, SH_get, ApplyKa, SoilCodeDefaults.Columns(0), Only_SH, StripSurcharges, sfrm, LoadCase, Design)
                         ElseIf LoadCase = 6 Then
                             If OnWriteVerbose Then
                                 cfrm.Add_SimpleText("Inside Field Surcharge")
@@ -233,7 +233,7 @@ Partial Friend Module SoilSpringSetup
                             If OnWriteVerbose Then
                                 cfrm.Add_SimpleText("Checking All Surcharges")
                             End If
-                            StripSurcharges_ApplyFromVerticalStressAndKa(def, ba, bb, bu, a, bu.Walls(0).S(0).STRIP_BETA, Surch, False, BinaryResources.GetDouble(3), SoilCodeDefaults.Columns(0), False, StripSurcharges, sfrm, LoadCase, Design)
+                            StripSurcharges_ApplyFromVerticalStressAndKa(def, ba, bb, bu, a, bu.Walls(0).Stages(0).STRIP_BETA, Surch, False, BinaryResources.GetDouble(3), SoilCodeDefaults.Columns(0), False, StripSurcharges, sfrm, LoadCase, Design)
                         Else
                             IsSurf = def.IsSurface
                             If def.IsSurface And IgnoreLoads Then

@@ -13,9 +13,9 @@ Partial Module SoilSpringSetup
         Dim Kact As Double, junkVal As Double, DrivingMoment As Double, ResistingMoment As Double
         Dim SelfWeight As Double = 9
         Dim ext2 As Double = 9
-        Dim WATERcase As Boolean = StageArrayUtils.UseNetWaterMethod(myProject.Walls(0).S(i), paramsTBS.Cases(0))
+        Dim WATERcase As Boolean = StageArrayUtils.UseNetWaterMethod(myProject.Walls(0).Stages(i), paramsTBS.Cases(0))
         Dim IsUpStream As Boolean
-        If myProject.Walls(0).S(i).UndrainedAnalysis = 2 Then IsUpStream = True
+        If myProject.Walls(0).Stages(i).UndrainedAnalysis = 2 Then IsUpStream = True
         ' Projects without a right wall leave every support and stage value untouched.
         If Not myProject.UseRightWall Then Exit Sub 'only adjust effect on the left wall if the right toe is in dead space
         Try
@@ -33,19 +33,19 @@ Partial Module SoilSpringSetup
 
             If a < 0 Then Exit Sub 'no wall on that location
 
-            Dim ymaxL As Double = myProject.Walls(0).S(i).LeftSurface(myProject.Walls(0).S(i).LeftSurface.GetUpperBound(0)).Y
-            Dim yminL As Double = myProject.Walls(0).S(i).RightSurface(0).Y
+            Dim ymaxL As Double = myProject.Walls(0).Stages(i).LeftSurface(myProject.Walls(0).Stages(i).LeftSurface.GetUpperBound(0)).Y
+            Dim yminL As Double = myProject.Walls(0).Stages(i).RightSurface(0).Y
 
-            Dim ymaxR As Double = myProject.Walls(1).S(i).LeftSurface(myProject.Walls(1).S(i).LeftSurface.GetUpperBound(0)).Y
-            Dim yminR As Double = myProject.Walls(1).S(i).RightSurface(0).Y
+            Dim ymaxR As Double = myProject.Walls(1).Stages(i).LeftSurface(myProject.Walls(1).Stages(i).LeftSurface.GetUpperBound(0)).Y
+            Dim yminR As Double = myProject.Walls(1).Stages(i).RightSurface(0).Y
 
             Dim UseLeft As Boolean = True
             Dim xmlBuilder As New FormulaFormatting.FractionBuilder()
             ' UseLeft is set by this call and alone picks the branch below.
-            Dim ImpactFactor As Double = MseCalculator.SteppedWalls_ImpactFactor(i, myProject.Walls(0).MyWall, myProject.Walls(1).MyWall, myProject.Walls(0).S(i), myProject.Walls(1).S(i), UseLeft, junkStr1, junkStr2, b12E, xmlBuilder, myProject.ProjectInfo)
+            Dim ImpactFactor As Double = MseCalculator.SteppedWalls_ImpactFactor(i, myProject.Walls(0).MyWall, myProject.Walls(1).MyWall, myProject.Walls(0).Stages(i), myProject.Walls(1).Stages(i), UseLeft, junkStr1, junkStr2, b12E, xmlBuilder, myProject.ProjectInfo)
 
             If UseLeft Then
-                If b12E Then myProject.Walls(1).S(i).MyXML.Formulas.AddRange(xmlBuilder.Formulas)
+                If b12E Then myProject.Walls(1).Stages(i).MyXML.Formulas.AddRange(xmlBuilder.Formulas)
                 'if the wall that has the same impactfactor as the main soil layer is found
                 If ymaxL <> yminL Then Exit Sub 'dead space width is greate for the left than the main excavation
                 ' Only the first collected support decides whether the branch runs, but each
@@ -70,35 +70,35 @@ Partial Module SoilSpringSetup
 
                         ' This -88 survives only if a later step throws, because bn is overwritten
                         ' with the factor below.
-                        myProject.Walls(0).S(i).bn = -88
-                        myProject.Walls(0).S(i).Use_FS_PAS = True
+                        myProject.Walls(0).Stages(i).bn = -88
+                        myProject.Walls(0).Stages(i).Use_FS_PAS = True
                         ' junks gets one slot per RES.EL element so that Place_LineLoadQ can fill
                         ' it before it is copied into row i of ShearLoadQl.
-                        ReDim junks(myProject.Walls(0).b.RES.EL.GetUpperBound(0))
-                        Place_LineLoadQ(i, junks, myProject.Walls(0).b, myProject.Walls(0).S(i), myProject.Water(0, i), [MyBase], ymaxL, -1, 0, myProject, paramsTBS, counter, b12H, junkDbl, junkStr1, junkStr2)
-                        GeometryHelpers.Array_TransferSingleRowToDoubleArray(junks, myProject.Walls(0).b.ShearLoadQl, i)
+                        ReDim junks(myProject.Walls(0).Settings.RES.EL.GetUpperBound(0))
+                        Place_LineLoadQ(i, junks, myProject.Walls(0).Settings, myProject.Walls(0).Stages(i), myProject.Water(0, i), [MyBase], ymaxL, -1, 0, myProject, paramsTBS, counter, b12H, junkDbl, junkStr1, junkStr2)
+                        GeometryHelpers.Array_TransferSingleRowToDoubleArray(junks, myProject.Walls(0).Settings.ShearLoadQl, i)
 
                         Dim extmin As Double
                         ' extmin stays 0 when ch is False.
-                        If myProject.Walls(0).S(i).ch Then extmin = New BaseResistanceCalculations.BaseResistanceCalculator().BaseResistance(i, myProject.Walls(0).S(i), myProject.Walls(0).b, myProject, [MyBase], 0, spts, paramsTBS, myProject.Walls(0).S(i).MyXML, True, myProject.Walls(0).MyWall, projModel)
+                        If myProject.Walls(0).Stages(i).ch Then extmin = New BaseResistanceCalculations.BaseResistanceCalculator().BaseResistance(i, myProject.Walls(0).Stages(i), myProject.Walls(0).Settings, myProject, [MyBase], 0, spts, paramsTBS, myProject.Walls(0).Stages(i).MyXML, True, myProject.Walls(0).MyWall, projModel)
 
-                        Kact = FS_Toe_MULTI_PAS_TOTAL(i, myProject.Walls(0).b, myProject.Walls(0).S(i), -1, paramsw(a), junks, ymaxL, 0, junkVal, paramsTBS.Cases(counter).F_WaterDR, paramsTBS.Cases(counter).F_WaterRES, WATERcase, myProject.Walls(0).S(i).br, myProject.Walls(0).S(i).bs, junkStr1, junkStr2, myProject.Walls(0).S(i).UseWallAxial, myProject.Walls(1).S(i).MyXML, IsUpStream, extmin, myProject.Walls(0).MyWall, myProject.ProjectInfo)
+                        Kact = FS_Toe_MULTI_PAS_TOTAL(i, myProject.Walls(0).Settings, myProject.Walls(0).Stages(i), -1, paramsw(a), junks, ymaxL, 0, junkVal, paramsTBS.Cases(counter).F_WaterDR, paramsTBS.Cases(counter).F_WaterRES, WATERcase, myProject.Walls(0).Stages(i).br, myProject.Walls(0).Stages(i).bs, junkStr1, junkStr2, myProject.Walls(0).Stages(i).UseWallAxial, myProject.Walls(1).Stages(i).MyXML, IsUpStream, extmin, myProject.Walls(0).MyWall, myProject.ProjectInfo)
 
                         ' br and bs are read back right after the call, so the call has to come
                         ' before these lines.
-                        DrivingMoment = myProject.Walls(0).S(i).br
+                        DrivingMoment = myProject.Walls(0).Stages(i).br
                         For k = 0 To a 'adjusting the wall driving moment for the effect of the walls under dead space and also linking slope wall to the another bottom wall that has the same length
                             ' Each support adds -spacing*FxST/S. With spacing 2, FxST -90 and S 3,
                             ' that adds 60.
                             DrivingMoment += -myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(k)).FxST(i) / myProject.Supports2(paramsw(k)).S
                         Next
 
-                        ResistingMoment = myProject.Walls(0).S(i).bs
+                        ResistingMoment = myProject.Walls(0).Stages(i).bs
 
                     Else
 
-                        DrivingMoment = myProject.Walls(0).S(i).cb + (myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(0)).Fx(i) / myProject.Supports2(paramsw(0)).S)
-                        ResistingMoment = myProject.Walls(0).S(i).bw
+                        DrivingMoment = myProject.Walls(0).Stages(i).cb + (myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(0)).Fx(i) / myProject.Supports2(paramsw(0)).S)
+                        ResistingMoment = myProject.Walls(0).Stages(i).bw
 
                     End If
 
@@ -110,16 +110,16 @@ Partial Module SoilSpringSetup
                     End Try
 
                     ' bq, bn, bt and bm all receive the same factor.
-                    myProject.Walls(0).S(i).br = DrivingMoment
-                    myProject.Walls(0).S(i).bq = Kact
-                    myProject.Walls(0).S(i).bn = Kact
-                    myProject.Walls(0).S(i).bt = Kact 'has no meaning
-                    myProject.Walls(0).S(i).bm = Kact
-                    myProject.Walls(0).S(i).bl = junkVal ' has no meaning
+                    myProject.Walls(0).Stages(i).br = DrivingMoment
+                    myProject.Walls(0).Stages(i).bq = Kact
+                    myProject.Walls(0).Stages(i).bn = Kact
+                    myProject.Walls(0).Stages(i).bt = Kact 'has no meaning
+                    myProject.Walls(0).Stages(i).bm = Kact
+                    myProject.Walls(0).Stages(i).bl = junkVal ' has no meaning
 
                 End If
             Else
-                If b12E Then myProject.Walls(0).S(i).MyXML.Formulas.AddRange(xmlBuilder.Formulas)
+                If b12E Then myProject.Walls(0).Stages(i).MyXML.Formulas.AddRange(xmlBuilder.Formulas)
                 If ymaxR <> yminR Then Exit Sub 'dead space width is greate for the left than the main excavation
                 If myProject.Supports2(paramsw(0)).Z <= ymaxR Then
                     If Not UseNetWater Then
@@ -135,27 +135,27 @@ Partial Module SoilSpringSetup
                                 myProject.Supports2(paramsw(k)).Fx(i) = ext2 * myProject.Supports2(paramsw(k)).FxST(i)
                             End If
                         Next
-                        myProject.Walls(1).S(i).bn = -88
-                        myProject.Walls(1).S(i).Use_FS_PAS = True
-                        ReDim junks(myProject.Walls(0).b.RES.EL.GetUpperBound(0))
-                        ReDim junks(myProject.Walls(1).b.RES.EL.GetUpperBound(0))
-                        Place_LineLoadQ(i, junks, myProject.Walls(1).b, myProject.Walls(1).S(i), myProject.Water(1, i), [MyBase], ymaxL, 1, 1, myProject, paramsTBS, counter, b12H, junkDbl, junkStr1, junkStr2)
-                        GeometryHelpers.Array_TransferSingleRowToDoubleArray(junks, myProject.Walls(1).b.ShearLoadQl, i)
+                        myProject.Walls(1).Stages(i).bn = -88
+                        myProject.Walls(1).Stages(i).Use_FS_PAS = True
+                        ReDim junks(myProject.Walls(0).Settings.RES.EL.GetUpperBound(0))
+                        ReDim junks(myProject.Walls(1).Settings.RES.EL.GetUpperBound(0))
+                        Place_LineLoadQ(i, junks, myProject.Walls(1).Settings, myProject.Walls(1).Stages(i), myProject.Water(1, i), [MyBase], ymaxL, 1, 1, myProject, paramsTBS, counter, b12H, junkDbl, junkStr1, junkStr2)
+                        GeometryHelpers.Array_TransferSingleRowToDoubleArray(junks, myProject.Walls(1).Settings.ShearLoadQl, i)
 
                         Dim extmin As Double
-                        If myProject.Walls(0).S(i).ch Then extmin = New BaseResistanceCalculations.BaseResistanceCalculator().BaseResistance(i, myProject.Walls(1).S(i), myProject.Walls(1).b, myProject, [MyBase], 1, spts, paramsTBS, myProject.Walls(0).S(i).MyXML, True, myProject.Walls(1).MyWall, projModel)
-                        Kact = FS_Toe_MULTI_PAS_TOTAL(i, myProject.Walls(1).b, myProject.Walls(1).S(i), 1, paramsw(a), junks, ymaxR, 0, junkVal, paramsTBS.Cases(counter).F_WaterDR, paramsTBS.Cases(counter).F_WaterRES, WATERcase, myProject.Walls(1).S(i).br, myProject.Walls(1).S(i).bs, junkStr1, junkStr2, b12E, myProject.Walls(1).S(i).MyXML, IsUpStream, extmin, myProject.Walls(1).MyWall, myProject.ProjectInfo)
+                        If myProject.Walls(0).Stages(i).ch Then extmin = New BaseResistanceCalculations.BaseResistanceCalculator().BaseResistance(i, myProject.Walls(1).Stages(i), myProject.Walls(1).Settings, myProject, [MyBase], 1, spts, paramsTBS, myProject.Walls(0).Stages(i).MyXML, True, myProject.Walls(1).MyWall, projModel)
+                        Kact = FS_Toe_MULTI_PAS_TOTAL(i, myProject.Walls(1).Settings, myProject.Walls(1).Stages(i), 1, paramsw(a), junks, ymaxR, 0, junkVal, paramsTBS.Cases(counter).F_WaterDR, paramsTBS.Cases(counter).F_WaterRES, WATERcase, myProject.Walls(1).Stages(i).br, myProject.Walls(1).Stages(i).bs, junkStr1, junkStr2, b12E, myProject.Walls(1).Stages(i).MyXML, IsUpStream, extmin, myProject.Walls(1).MyWall, myProject.ProjectInfo)
 
-                        DrivingMoment = myProject.Walls(1).S(i).br
+                        DrivingMoment = myProject.Walls(1).Stages(i).br
                         For k = 0 To a 'adjusting the wall driving moment for the effect of the walls under dead space and also linking slope wall to the another bottom wall that has the same length
                             ' Here FxEND is added with a positive sign, unlike the -FxST term on
                             ' the left side.
                             DrivingMoment += myProject.Walls(1).MyWall.WallSpacing() * myProject.Supports2(paramsw(k)).FxEND(i) / myProject.Supports2(paramsw(k)).S
                         Next
-                        ResistingMoment = myProject.Walls(1).S(i).bs
+                        ResistingMoment = myProject.Walls(1).Stages(i).bs
                     Else
-                        DrivingMoment = myProject.Walls(0).S(i).cb + (myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(0)).Fx(i) / myProject.Supports2(paramsw(0)).S)
-                        ResistingMoment = myProject.Walls(0).S(i).bw
+                        DrivingMoment = myProject.Walls(0).Stages(i).cb + (myProject.Walls(0).MyWall.WallSpacing() * myProject.Supports2(paramsw(0)).Fx(i) / myProject.Supports2(paramsw(0)).S)
+                        ResistingMoment = myProject.Walls(0).Stages(i).bw
                     End If
 
                     Try
@@ -163,12 +163,12 @@ Partial Module SoilSpringSetup
                     Catch ex As Exception
                         Kact = 9999
                     End Try
-                    myProject.Walls(1).S(i).br = DrivingMoment
-                    myProject.Walls(1).S(i).bq = Kact
-                    myProject.Walls(1).S(i).bn = Kact
-                    myProject.Walls(1).S(i).bt = Kact 'has no meaning
-                    myProject.Walls(1).S(i).bm = Kact
-                    myProject.Walls(1).S(i).bl = junkVal ' has no meaning
+                    myProject.Walls(1).Stages(i).br = DrivingMoment
+                    myProject.Walls(1).Stages(i).bq = Kact
+                    myProject.Walls(1).Stages(i).bn = Kact
+                    myProject.Walls(1).Stages(i).bt = Kact 'has no meaning
+                    myProject.Walls(1).Stages(i).bm = Kact
+                    myProject.Walls(1).Stages(i).bl = junkVal ' has no meaning
                 End If
             End If
         Catch ex As Exception

@@ -454,7 +454,7 @@ Partial Module SoilSpringSetup
 
         ' Only the first wall's first stage decides the code source, and that decision applies to
         ' all stages.
-        If Stages.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).UseMultipleCodes Then
+        If Stages.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UseMultipleCodes Then
             For iz = BinaryResources.GetInt(1) To Stages.GetNumberOfStages
                 SetUp_SoilSpringStrengthsSPT(Analysis, SPT, UseUserInputCodes, UseSeisProfiles, UndrainedStrengthMultipliers, Nfs, iz)
             Next
@@ -503,9 +503,9 @@ Partial Module SoilSpringSetup
 
         ' The first wall's first stage decides between the stage's own codes and a temp copy for
         ' all stages. Each call also receives that wall's stage setting for iz.
-        If Stages.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).UseMultipleCodes Then
+        If Stages.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UseMultipleCodes Then
             For iz = BinaryResources.GetInt(1) To Stages.GetNumberOfStages
-                Setup_SoilSpringStrengthsCPT(Analysis, UseUserInputCodes, UseSeisProfiles, UndrainedStrengthMultipliers, Stages, Nfs, CPT, iz, SoilTypes, Stages.Walls(BinaryResources.GetInt(1)).S(iz), Stratigraphy)
+                Setup_SoilSpringStrengthsCPT(Analysis, UseUserInputCodes, UseSeisProfiles, UndrainedStrengthMultipliers, Stages, Nfs, CPT, iz, SoilTypes, Stages.Walls(BinaryResources.GetInt(1)).Stages(iz), Stratigraphy)
             Next
         Else
             For iz = BinaryResources.GetInt(1) To Stages.GetNumberOfStages
@@ -513,7 +513,7 @@ Partial Module SoilSpringSetup
                 Stages.Return_TempUserCode(iz, BinaryResources.GetInt(1), TempStageCode)
 
                 'Use the temp stage code
-                Call Setup_SoilSpringStrengthsCPT(Analysis, UseUserInputCodes, UseSeisProfiles, UndrainedStrengthMultipliers, Stages, TempStageCode, CPT, iz, SoilTypes, Stages.Walls(BinaryResources.GetInt(1)).S(iz), Stratigraphy)
+                Call Setup_SoilSpringStrengthsCPT(Analysis, UseUserInputCodes, UseSeisProfiles, UndrainedStrengthMultipliers, Stages, TempStageCode, CPT, iz, SoilTypes, Stages.Walls(BinaryResources.GetInt(1)).Stages(iz), Stratigraphy)
             Next
         End If
 

@@ -54,7 +54,7 @@ Partial Module SoilSpringSetup
                                      GWLayer, GWIsReliable, False, False, Slabs.Slabs, Slabs, AngleB)
         Skinfriction(SLxt) = ELForce(SLxt).Cohesion / KA
         JF(SLxt) = ELForce(SLxt).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
-        Evh(SLxt) = FlowBoundaryHelpers.Water_EL(C, GeoMatls, Xt(SLxt), XON.RES.x, GWLayer.Walls(0).S(C))
+        Evh(SLxt) = FlowBoundaryHelpers.Water_EL(C, GeoMatls, Xt(SLxt), XON.RES.x, GWLayer.Walls(0).Stages(C))
         WA(SLxt) = SurfaceCalculations.SVE(Slabs.Slabs, C, Xt(SLxt), YS(SLxt), YS(SLxt), BinaryResources.GetDouble(8), ELta, AllDesigns, GWChartB, False, Sid, SoilList, GWLayer, True, GWIsReliable, accIndex, True, Slabs)
         ' U is the outermost surface X on the side where Xis lies. Water lookups clamp X to U so
         ' they never go past the surface's last point.
@@ -95,7 +95,7 @@ Partial Module SoilSpringSetup
                                      GWLayer, GWIsReliable, False, False, Slabs.Slabs, Slabs, AngleB)
         Skinfriction(0) = ELForce(0).Cohesion / KA
         JF(0) = ELForce(0).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
-        Evh(0) = FlowBoundaryHelpers.Water_EL(C, GeoMatls, Xt(0), XON.RES.x, GWLayer.Walls(0).S(C))
+        Evh(0) = FlowBoundaryHelpers.Water_EL(C, GeoMatls, Xt(0), XON.RES.x, GWLayer.Walls(0).Stages(C))
         ' The toe passes Evh(0) to SVE, whereas the top node passes its own YS.
         WA(0) = SurfaceCalculations.SVE(Slabs.Slabs, C, Xt(0), YS(0), Evh(0), BinaryResources.GetDouble(8), ELta, AllDesigns, GWChartB, False, Sid, SoilList, GWLayer, True, GWIsReliable, accIndex, True, Slabs)
         Rvh(0) = FlowBoundaryHelpers.Water_UatXYZ(C, GeoMatls, GWChartB, ELta, ELtas, Xt(0), YS(0), BinaryResources.GetDouble(8), Sid, GWLayer.ProjectInfo, GWLayer, XON, Slabs)
@@ -119,7 +119,7 @@ Partial Module SoilSpringSetup
         '----------------------------------------------
         For angz = 1 To SLxt - 1
             YS(angz) = YS(0) + (Xt(angz) - Xt(0)) * XM
-            Evh(angz) = FlowBoundaryHelpers.Water_EL(C, GeoMatls, Xt(angz), XON.RES.x, GWLayer.Walls(0).S(C))
+            Evh(angz) = FlowBoundaryHelpers.Water_EL(C, GeoMatls, Xt(angz), XON.RES.x, GWLayer.Walls(0).Stages(C))
 
             ELForce(angz) = UnitConversions.SoilAt_XYZ(C, Xt(angz), YS(angz), ELta, AllDesigns, GWChartB, SoilList, accIndex, False,
                                      GWLayer, GWIsReliable, False, False, Slabs.Slabs, Slabs, AngleB)
@@ -192,7 +192,7 @@ Partial Module SoilSpringSetup
             Rvh(angz) = FlowBoundaryHelpers.Water_UatXYZ(C, GeoMatls, GWChartB, ELta, ELtas, System.Math.Max(Xt(angz), U), YS(angz), BinaryResources.GetDouble(8), Sid, GWLayer.ProjectInfo, GWLayer, XON, Slabs)
         End If
 
-        Evh(angz) = FlowBoundaryHelpers.Water_EL(C, GeoMatls, Xt(angz), XON.RES.x, GWLayer.Walls(0).S(C))
+        Evh(angz) = FlowBoundaryHelpers.Water_EL(C, GeoMatls, Xt(angz), XON.RES.x, GWLayer.Walls(0).Stages(C))
 
         EH(angz - 1) = (WF(angz) + WF(angz - 1)) * EY(angz - 1) / BinaryResources.GetDouble(11)
         iRX(angz - 1) = (Rvh(angz) + Rvh(angz - 1)) * SGDF(angz - 1) / BinaryResources.GetDouble(11)

@@ -74,7 +74,7 @@ Partial Module SoilSpringSetup
             Qb(sốđoạn) = TTC(sốđoạn).Cohesion / NC
             ' Qc feeds Math.Tan, which takes radians.
             Qc(sốđoạn) = TTC(sốđoạn).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
-            Uc(sốđoạn) = FlowBoundaryHelpers.Water_EL(LB, BackWater, Qa(sốđoạn), Back.X, prj.Walls(0).S(LB))
+            Uc(sốđoạn) = FlowBoundaryHelpers.Water_EL(LB, BackWater, Qa(sốđoạn), Back.X, prj.Walls(0).Stages(LB))
             QF(sốđoạn) = SurfaceCalculations.SVE(hs.Slabs, LB, Qa(sốđoạn), Y(sốđoạn), Y(sốđoạn), 0, Phía_trái_, TT, Back, False, ND, PerU, prj, True, KT, eI, True, hs)
             ' Water lookups clamp x to the last RightSurface point when the ground behind is at or
             ' above the bottom, otherwise to the first LeftSurface point.
@@ -103,7 +103,7 @@ Partial Module SoilSpringSetup
             TTC(0) = UnitConversions.SoilAt_XYZ(LB, Qa(0), Y(0), Phía_trái_, TT, Back, PerU, eI, False, prj, KT, False, False, hs.Slabs, hs, θp)
             Qb(0) = TTC(0).Cohesion / NC
             Qc(0) = TTC(0).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
-            Uc(0) = FlowBoundaryHelpers.Water_EL(LB, BackWater, Qa(0), Back.X, prj.Walls(0).S(LB))
+            Uc(0) = FlowBoundaryHelpers.Water_EL(LB, BackWater, Qa(0), Back.X, prj.Walls(0).Stages(LB))
             QF(0) = SurfaceCalculations.SVE(hs.Slabs, LB, Qa(0), Y(0), Uc(0), 0, Phía_trái_, TT, Back, False, ND, PerU, prj, True, KT, eI, True, hs)
             Qd(0) = FlowBoundaryHelpers.Water_UatXYZ(LB, BackWater, Back, Phía_trái_, Phía_phải, Qa(0), Y(0), 0, ND, prj.ProjectInfo, prj, WPOUTs, hs)
             Δy = (Y(sốđoạn) - Y(0)) / (Qa(sốđoạn) - Qa(0))
@@ -118,7 +118,7 @@ Partial Module SoilSpringSetup
             For i = 1 To sốđoạn - 1
                 Qa(i) = Qa(0) + ΔX * i
                 Y(i) = Y(0) + (Qa(i) - Qa(0)) * Δy
-                Uc(i) = FlowBoundaryHelpers.Water_EL(LB, BackWater, Qa(i), Back.X, prj.Walls(0).S(LB))
+                Uc(i) = FlowBoundaryHelpers.Water_EL(LB, BackWater, Qa(i), Back.X, prj.Walls(0).Stages(LB))
                 TTC(i) = UnitConversions.SoilAt_XYZ(LB, Qa(i), Y(i), Phía_trái_, TT, Back, PerU, eI, False, prj, KT, False, False, hs.Slabs, hs, θp)
                 Qb(i) = TTC(i).Cohesion / NC
                 Qc(i) = TTC(i).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
@@ -184,7 +184,7 @@ Partial Module SoilSpringSetup
             Else
                 Qd(i) = FlowBoundaryHelpers.Water_UatXYZ(LB, BackWater, Back, Phía_trái_, Phía_phải, Math.Max(Qa(i), bien_1), Y(i), 0, ND, prj.ProjectInfo, prj, WPOUTs, hs)
             End If
-            Uc(i) = FlowBoundaryHelpers.Water_EL(LB, BackWater, Qa(i), Back.X, prj.Walls(0).S(LB))
+            Uc(i) = FlowBoundaryHelpers.Water_EL(LB, BackWater, Qa(i), Back.X, prj.Walls(0).Stages(LB))
             X1(i - 1) = (Qe(i) + Qe(i - 1)) * SL2(i - 1) / 2
             SUBZ1 += X1(i - 1)
             X2(i - 1) = (Qd(i) + Qd(i - 1)) * SL1(i - 1) / 2

@@ -94,7 +94,7 @@ Partial Module SoilSpringSetup
             cohesion(nSlices) = soils(nSlices).Cohesion / cohesionDivisor
             ' Tan and Sin later take these friction values as radians.
             friction(nSlices) = soils(nSlices).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
-            waterEl(nSlices) = FlowBoundaryHelpers.Water_EL(stageIndex, options, baseX(nSlices), solver.RES.x, section.Walls(BinaryResources.GetInt(1)).S(stageIndex))
+            waterEl(nSlices) = FlowBoundaryHelpers.Water_EL(stageIndex, options, baseX(nSlices), solver.RES.x, section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex))
             verticalStress(nSlices) = SurfaceCalculations.SVE(project.Slabs, stageIndex, baseX(nSlices), baseY(nSlices), waterEl(nSlices), BinaryResources.GetDouble(8), stage, boringData, wall, BinaryResources.GetInt(1) <> 0, unitSystem, soilLayers, section, BinaryResources.GetInt(0) <> 0, flag, codeSet, BinaryResources.GetInt(0) <> 0, project)
             ' edgeX is set only here, and the slice loop depends on it, so this block must run
             ' before the loop. Pore pressure lookups clamp x to the last right-surface point or
@@ -131,7 +131,7 @@ Partial Module SoilSpringSetup
             soils(BinaryResources.GetInt(1)) = UnitConversions.SoilAt_XYZ(stageIndex, baseX(BinaryResources.GetInt(1)), baseY(BinaryResources.GetInt(1)), stage, boringData, wall, soilLayers, codeSet, BinaryResources.GetInt(1) <> 0, section, flag, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, project.Slabs, project, chordAngle)
             cohesion(BinaryResources.GetInt(1)) = soils(BinaryResources.GetInt(1)).Cohesion / cohesionDivisor
             friction(BinaryResources.GetInt(1)) = soils(BinaryResources.GetInt(1)).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
-            waterEl(BinaryResources.GetInt(1)) = FlowBoundaryHelpers.Water_EL(stageIndex, options, baseX(BinaryResources.GetInt(1)), solver.RES.x, section.Walls(BinaryResources.GetInt(1)).S(stageIndex))
+            waterEl(BinaryResources.GetInt(1)) = FlowBoundaryHelpers.Water_EL(stageIndex, options, baseX(BinaryResources.GetInt(1)), solver.RES.x, section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex))
             verticalStress(BinaryResources.GetInt(1)) = SurfaceCalculations.SVE(project.Slabs, stageIndex, baseX(BinaryResources.GetInt(1)), baseY(BinaryResources.GetInt(1)), waterEl(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), stage, boringData, wall, BinaryResources.GetInt(1) <> 0, unitSystem, soilLayers, section, BinaryResources.GetInt(0) <> 0, flag, codeSet, BinaryResources.GetInt(0) <> 0, project)
             baseU(BinaryResources.GetInt(1)) = FlowBoundaryHelpers.Water_UatXYZ(stageIndex, options, wall, stage, otherStage, baseX(BinaryResources.GetInt(1)), baseY(BinaryResources.GetInt(1)), BinaryResources.GetDouble(8), unitSystem, section.ProjectInfo, section, solver, project)
             ' The slope is fixed from the two end points. Every interior point is placed on this
@@ -155,7 +155,7 @@ Partial Module SoilSpringSetup
             For idx = BinaryResources.GetInt(0) To nSlices - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 baseX(idx) = baseX(BinaryResources.GetInt(1)) + sliceWidth * idx
                 baseY(idx) = baseY(BinaryResources.GetInt(1)) + (baseX(idx) - baseX(BinaryResources.GetInt(1))) * slope
-                waterEl(idx) = FlowBoundaryHelpers.Water_EL(stageIndex, options, baseX(idx), solver.RES.x, section.Walls(BinaryResources.GetInt(1)).S(stageIndex))
+                waterEl(idx) = FlowBoundaryHelpers.Water_EL(stageIndex, options, baseX(idx), solver.RES.x, section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex))
                 soils(idx) = UnitConversions.SoilAt_XYZ(stageIndex, baseX(idx), baseY(idx), stage, boringData, wall, soilLayers, codeSet, BinaryResources.GetInt(1) <> 0, section, flag, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0, project.Slabs, project, chordAngle)
                 cohesion(idx) = soils(idx).Cohesion / cohesionDivisor
                 friction(idx) = soils(idx).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
@@ -224,7 +224,7 @@ Partial Module SoilSpringSetup
             Else
                 baseU(idx) = FlowBoundaryHelpers.Water_UatXYZ(stageIndex, options, wall, stage, otherStage, Max(baseX(idx), edgeX), baseY(idx), BinaryResources.GetDouble(8), unitSystem, section.ProjectInfo, section, solver, project)
             End If
-            waterEl(idx) = FlowBoundaryHelpers.Water_EL(stageIndex, options, baseX(idx), solver.RES.x, section.Walls(BinaryResources.GetInt(1)).S(stageIndex))
+            waterEl(idx) = FlowBoundaryHelpers.Water_EL(stageIndex, options, baseX(idx), solver.RES.x, section.Walls(BinaryResources.GetInt(1)).Stages(stageIndex))
             surfaceWaterForce(idx - BinaryResources.GetInt(0)) = (surfaceU(idx) + surfaceU(idx - BinaryResources.GetInt(0))) * surfaceLength(idx - BinaryResources.GetInt(0)) / BinaryResources.GetDouble(11)
             baseWaterForce(idx - BinaryResources.GetInt(0)) = (baseU(idx) + baseU(idx - BinaryResources.GetInt(0))) * baseLength(idx - BinaryResources.GetInt(0)) / BinaryResources.GetDouble(11)
             dx = baseX(idx) - baseX(idx - BinaryResources.GetInt(0))

@@ -257,7 +257,7 @@ Partial Module SoilSpringSetup
                             reducePhi = CBool(BinaryResources.GetInt(1))
                         End If
 
-                        SurchargeCalculations.StripSurcharges_ApplyFromVerticalStressAndKa(surcharge, solver, stage, section, surchargeId, section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).STRIP_BETA, loadFactor, reducePhi, useDefaultVertical, SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), reduceModulus, layers, boring, loadType, wall, project)
+                        SurchargeCalculations.StripSurcharges_ApplyFromVerticalStressAndKa(surcharge, solver, stage, section, surchargeId, section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).STRIP_BETA, loadFactor, reducePhi, useDefaultVertical, SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), reduceModulus, layers, boring, loadType, wall, project)
 
                     ElseIf loadType = BinaryResources.GetInt(17) Then
 
@@ -272,7 +272,7 @@ Partial Module SoilSpringSetup
                         If showDetails Then
                             report.Add_SimpleText(TextDecoder.Decode("", 58203))
                         End If
-                        SurchargeCalculations.StripSurcharges_ApplyFromVerticalStressAndKa(surcharge, solver, stage, section, surchargeId, section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).STRIP_BETA, loadFactor, CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(3), SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), layers, boring, loadType, wall, project)
+                        SurchargeCalculations.StripSurcharges_ApplyFromVerticalStressAndKa(surcharge, solver, stage, section, surchargeId, section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).STRIP_BETA, loadFactor, CBool(BinaryResources.GetInt(1)), BinaryResources.GetDouble(3), SoilCodeDefaults.Columns(BinaryResources.GetInt(1)), CBool(BinaryResources.GetInt(1)), layers, boring, loadType, wall, project)
                     Else
                         isSurface = surcharge.IsSurface
 

@@ -501,7 +501,7 @@ Partial Module SoilSpringSetup
                         If Loads(i).WallIndex <= 0 Then
                             MyStress = SH_StripLoad(Loads(i), CurLoadLayerAtPoint, p_MyPoint, YsurfaceAtPointX, myBool, myitem, CurGeometry, MySoil, CheckDisturbance, Loads(i).CutOffAboveElevation, Materials, 0)
                         Else
-                            MyStress = SH_StripLoad(Loads(i), CurLoadLayerAtPoint, p_MyPoint, YsurfaceAtPointX, myBool, MySoil.Walls(Loads(i).WallIndex).S(CurLoadLayerAtPoint), MySoil.Walls(Loads(i).WallIndex).MyWall, MySoil, CheckDisturbance, Loads(i).CutOffAboveElevation, Materials, 0)
+                            MyStress = SH_StripLoad(Loads(i), CurLoadLayerAtPoint, p_MyPoint, YsurfaceAtPointX, myBool, MySoil.Walls(Loads(i).WallIndex).Stages(CurLoadLayerAtPoint), MySoil.Walls(Loads(i).WallIndex).MyWall, MySoil, CheckDisturbance, Loads(i).CutOffAboveElevation, Materials, 0)
                         End If
                         SigmaZ = SigmaZ + MyStress * f_LoadFactU
                     End If
@@ -562,7 +562,7 @@ Partial Module SoilSpringSetup
                             If Loads(i).WallIndex <= 0 Then
                                 MyStress = SZ_StripLoad(Loads(i), CurLoadLayerAtPoint, p_MyPoint, YsurfaceAtPointX, Loads(i).IsSurface, myitem, CurGeometry, Materials)
                             Else
-                                MyStress = SZ_StripLoad(Loads(i), CurLoadLayerAtPoint, p_MyPoint, YsurfaceAtPointX, Loads(i).IsSurface, MySoil.Walls(Loads(i).WallIndex).S(CurLoadLayerAtPoint), CurGeometry, Materials)
+                                MyStress = SZ_StripLoad(Loads(i), CurLoadLayerAtPoint, p_MyPoint, YsurfaceAtPointX, Loads(i).IsSurface, MySoil.Walls(Loads(i).WallIndex).Stages(CurLoadLayerAtPoint), CurGeometry, Materials)
                             End If
                             Tau = Tau + MyStress * f_LoadFactU
                             If LoadTypeHelpers.LoadTypeCatalog.IsPermanent(Loads(i).Type) = True Then Alfa0 = Alfa0 + MyStress * f_LoadFactU

@@ -40,17 +40,17 @@ Partial Module SoilSpringSetup
             Dim MAX_NoC As Integer = SoilCodeDefaults.ColumnList.Count - 1
             Dim DoneZeroStage As Boolean
 
-            For Each M As StageListHelpers.SoilCodeEntry In U_Ult.Walls(0).S(0).MultCode
+            For Each M As StageListHelpers.SoilCodeEntry In U_Ult.Walls(0).Stages(0).MultCode
                 M.IsIncluded = False
                 If M.Enabled Then DoneZeroStage = True
                 M.CodeIndex = Math.Min(M.CodeIndex, MAX_NoC)
             Next
 
             If DoneZeroStage = False Then
-                If U_Ult.Walls(0).S(0).MultCode.Count > 0 Then
-                    U_Ult.Walls(0).S(0).MultCode(0).Enabled = True
+                If U_Ult.Walls(0).Stages(0).MultCode.Count > 0 Then
+                    U_Ult.Walls(0).Stages(0).MultCode(0).Enabled = True
                 Else
-                    U_Ult.Walls(0).S(0).MultCode.Add(New StageListHelpers.SoilCodeEntry With {.Enabled = True, .CodeIndex = 0})
+                    U_Ult.Walls(0).Stages(0).MultCode.Add(New StageListHelpers.SoilCodeEntry With {.Enabled = True, .CodeIndex = 0})
                 End If
             End If
 
@@ -58,8 +58,8 @@ Partial Module SoilSpringSetup
                 For MyWall As Integer = 1 To U_Ult.GetNumberOfWalls
 
                     For SNo = 0 To NS
-                        U_Ult.Walls(MyWall).S(SNo).MultCode.Clear()
-                        U_Ult.Walls(MyWall).S(SNo).MultCode = StageListHelpers.SoilCodeEntry.CloneList(U_Ult.Walls(0).S(0).MultCode)
+                        U_Ult.Walls(MyWall).Stages(SNo).MultCode.Clear()
+                        U_Ult.Walls(MyWall).Stages(SNo).MultCode = StageListHelpers.SoilCodeEntry.CloneList(U_Ult.Walls(0).Stages(0).MultCode)
                     Next
                 Next
             End If
@@ -235,9 +235,9 @@ Partial Module SoilSpringSetup
             End If
 
             If CalcWithSeismicReversal = False Then
-                SeismicCalculations.EquilibriumSolver.Calculate_Seismic_Pres(Code, NCC, myU, MyS, U_Ult.Walls(iWall).c, MyInfo, MyBoring, MC, False, MyName, IsSeismic, False, U_Ult, iWall, SeismicData_CALCULATED, SI, ERR_MSG, False, LF, DEV, S3D)
+                SeismicCalculations.EquilibriumSolver.Calculate_Seismic_Pres(Code, NCC, myU, MyS, U_Ult.Walls(iWall).GroundWater, MyInfo, MyBoring, MC, False, MyName, IsSeismic, False, U_Ult, iWall, SeismicData_CALCULATED, SI, ERR_MSG, False, LF, DEV, S3D)
             Else
-                SeismicCalculations.EquilibriumSolver.Calculate_Seismic_Pres(Code, NCC, myU, MyS, U_Ult.Walls(iWall).c, MyInfo, MyBoring, MC, IsOriginalSignConventionTaken, MyName, IsSeismic, ReverseSeismic, U_Ult, iWall, SeismicData_CALCULATED, SI, ERR_MSG, False, LF, DEV, S3D)
+                SeismicCalculations.EquilibriumSolver.Calculate_Seismic_Pres(Code, NCC, myU, MyS, U_Ult.Walls(iWall).GroundWater, MyInfo, MyBoring, MC, IsOriginalSignConventionTaken, MyName, IsSeismic, ReverseSeismic, U_Ult, iWall, SeismicData_CALCULATED, SI, ERR_MSG, False, LF, DEV, S3D)
             End If
 
             UB = myU.EarthquakeAc.GetUpperBound(0)
@@ -288,7 +288,7 @@ I22:
                 IS_EQ = True
             End If
 
-            If U_Ult.Walls(iWall).S(Code).FloodSettings.CalculationMode > 0 Then
+            If U_Ult.Walls(iWall).Stages(Code).FloodSettings.CalculationMode > 0 Then
                 DebrisLoadModule.Context.CalculateFloodPressuresOnWallSide(U_Ult, Code, iWall,
                                                                           myU, MC.Cases(0), S3D.Walls, GWT_Exists, GWT_Elevation,
                                                                           True, True, MyS.MyXML)
@@ -322,7 +322,7 @@ I22:
             For iE = 0 To NE.Count - 1
                 If NE(iE).WallIndex = WallIndex And NE(iE).IsOnWall And NE(iE).IsActive(StageNo) Then
                     For iX = 0 To myU.NodeCount
-                        If myU.RES.EL(iX) <= NE(iE).ZPositions(StageNo) Then myU.RES.P(iX, StageNo) += (NE(iE).PzLoads(StageNo) * myU.Spacing)
+                        If myU.RES.EL(iX) <= NE(iE).ZPositions(StageNo) Then myU.RES.Pressure(iX, StageNo) += (NE(iE).PzLoads(StageNo) * myU.Spacing)
 
                     Next
                 End If
@@ -368,9 +368,9 @@ I22:
                     If Z2 <> Z1 Then
                         For iX = 1 To myU.NodeCount
                             If myU.RES.EL(iX) < Z1 And myU.RES.EL(iX) >= Z2 = True Then
-                                myU.RES.P(iX, StageNo) += (myU.RES.EL(iX + 1) - myU.RES.EL(iX)) * (BinaryResources.GetDouble(11) * QS1 + Sic * (Z1 - myU.RES.EL(iX))) / BinaryResources.GetDouble(11)
+                                myU.RES.Pressure(iX, StageNo) += (myU.RES.EL(iX + 1) - myU.RES.EL(iX)) * (BinaryResources.GetDouble(11) * QS1 + Sic * (Z1 - myU.RES.EL(iX))) / BinaryResources.GetDouble(11)
                             ElseIf myU.RES.EL(iX) < Z2 Then
-                                myU.RES.P(iX, StageNo) += QS2
+                                myU.RES.Pressure(iX, StageNo) += QS2
                             End If
                         Next
 

@@ -981,9 +981,9 @@ Partial Module SoilSpringSetup
             Cantilever_Conventional(stage, solver, stg, section.Walls(0).Stages(stage), options, boring, driveSide, resistSide, info.UnitSystem, wallIndex, soilLayers, codeSet, section, False, BinaryResources.GetDouble(9), message, txtStatus, errorFlag, indent, True, report, mainForm, False, retWall, logFile, project)
             If retWall.UseRT_Wall Then
                 For idx = Math.Min(solver.StageCount + 1, solver.NodeCount()) To solver.NodeCount()
-                    solver.RES.M(idx, stage) = solver.RES.M(Math.Max(solver.StageCount, 0), stage)
-                    solver.RES.VI(idx, stage) = solver.RES.VI(Math.Max(solver.StageCount, 0), stage)
-                    solver.RES.VJ(idx, stage) = solver.RES.VI(Math.Max(solver.StageCount, 0), stage)
+                    solver.RES.Moment(idx, stage) = solver.RES.Moment(Math.Max(solver.StageCount, 0), stage)
+                    solver.RES.ShearI(idx, stage) = solver.RES.ShearI(Math.Max(solver.StageCount, 0), stage)
+                    solver.RES.ShearJ(idx, stage) = solver.RES.ShearI(Math.Max(solver.StageCount, 0), stage)
                 Next
             End If
         Else
@@ -1007,13 +1007,13 @@ Partial Module SoilSpringSetup
             Next
 
             If Not solveSupported Then
-                solver.RES.VI(0, stage) = BinaryResources.GetDouble(8)
+                solver.RES.ShearI(0, stage) = BinaryResources.GetDouble(8)
                 Cantilever_Conventional(stage, solver, stg, section.Walls(0).Stages(stage), options, boring, driveSide, resistSide, info.UnitSystem, wallIndex, soilLayers, codeSet, section, False, BinaryResources.GetDouble(9), message, txtStatus, errorFlag, indent, True, report, mainForm, False, retWall, logFile, project)
                 If retWall.UseRT_Wall Then
                     For idx = Math.Min(solver.StageCount + 1, solver.NodeCount()) To solver.NodeCount()
-                        solver.RES.M(idx, stage) = solver.RES.M(solver.StageCount, stage)
-                        solver.RES.VI(idx, stage) = solver.RES.VI(solver.StageCount, stage)
-                        solver.RES.VJ(idx, stage) = solver.RES.VI(solver.StageCount, stage)
+                        solver.RES.Moment(idx, stage) = solver.RES.Moment(solver.StageCount, stage)
+                        solver.RES.ShearI(idx, stage) = solver.RES.ShearI(solver.StageCount, stage)
+                        solver.RES.ShearJ(idx, stage) = solver.RES.ShearI(solver.StageCount, stage)
                     Next
                 End If
             Else

@@ -103,9 +103,9 @@ Partial Friend Module SoilSpringSetup
             If Stages(ii).Calculate_BasalFS And Stages(ii).Basal_IsCalculated Then Max_FSbasal(ii) = Math.Min(Max_FSbasal(ii), Stages(ii).FS_BasalStability)
             'get the nodal results
             For J = 0 To LOAD_POINTS_DEPTH.GetUpperBound(0)
-                BM(J) = WallBody.RES.M(J, ii)
-                VI(J) = WallBody.RES.VI(J, ii)
-                VJ(J) = WallBody.RES.VJ(J, ii)
+                BM(J) = WallBody.RES.Moment(J, ii)
+                VI(J) = WallBody.RES.ShearI(J, ii)
+                VJ(J) = WallBody.RES.ShearJ(J, ii)
                 DX(J) = WallBody.DisplacementDx(J, ii)
             Next J
             '---------------------------------------------------------
@@ -171,9 +171,9 @@ Partial Friend Module SoilSpringSetup
                 '-------------------------------------------------
                 For J = 0 To Math.Min(UB_Stages, UB_BendingMoments)
                     'get the original moment curves
-                    Results_BendingMoments(J, UB_Depths) = WallBody.RES.M(I, J)
-                    Results_ShearForces(J, UB_Depths) = WallBody.RES.VI(I, J)
-                    Results_AxialForces(J, UB_Depths) = WallBody.RES.VJ(I, J)
+                    Results_BendingMoments(J, UB_Depths) = WallBody.RES.Moment(I, J)
+                    Results_ShearForces(J, UB_Depths) = WallBody.RES.ShearI(I, J)
+                    Results_AxialForces(J, UB_Depths) = WallBody.RES.ShearJ(I, J)
                     Results_Displacements(J, UB_Depths) = WallBody.DisplacementDx(I, J)
                 Next
             End If

@@ -249,9 +249,9 @@ Partial Module SoilSpringSetup
         Place_CantSlope(wallIndex, solver, slope, moment, shearI, shearJ, pressureI, pressureJ, lineLoad, section.ProjectInfo, wall)
         Place_CantDeflections(wallIndex, solver, deflection, deflectionWork, slope, moment, shearI, shearJ, pressureI, pressureJ, lineLoad, section.ProjectInfo, wall)
         For n As Integer = 0 To solver.NodeCount()
-            solver.RES.M(n, wallIndex) = moment(n)
-            solver.RES.VI(n, wallIndex) = shearI(n)
-            solver.RES.VJ(n, wallIndex) = shearJ(n)
+            solver.RES.Moment(n, wallIndex) = moment(n)
+            solver.RES.ShearI(n, wallIndex) = shearI(n)
+            solver.RES.ShearJ(n, wallIndex) = shearJ(n)
 
 
             solver.SoilStressAn(n, wallIndex) = slope(n)
@@ -273,13 +273,13 @@ Partial Module SoilSpringSetup
 
             If side > 0 Then
                 For n As Integer = solver.RES.bb(wallIndex) + 1 To solver.NodeCount()
-                    solver.RES.VI(n, wallIndex) = Math.Min(solver.RES.VI(n, wallIndex), maxShear)
-                    solver.RES.VJ(n, wallIndex) = Math.Min(solver.RES.VJ(n, wallIndex), maxShear)
+                    solver.RES.ShearI(n, wallIndex) = Math.Min(solver.RES.ShearI(n, wallIndex), maxShear)
+                    solver.RES.ShearJ(n, wallIndex) = Math.Min(solver.RES.ShearJ(n, wallIndex), maxShear)
                 Next
             Else
                 For n As Integer = solver.RES.bb(wallIndex) + 1 To solver.NodeCount()
-                    solver.RES.VI(n, wallIndex) = Math.Max(solver.RES.VI(n, wallIndex), -maxShear)
-                    solver.RES.VJ(n, wallIndex) = Math.Max(solver.RES.VJ(n, wallIndex), -maxShear)
+                    solver.RES.ShearI(n, wallIndex) = Math.Max(solver.RES.ShearI(n, wallIndex), -maxShear)
+                    solver.RES.ShearJ(n, wallIndex) = Math.Max(solver.RES.ShearJ(n, wallIndex), -maxShear)
                 Next
 
             End If

@@ -127,25 +127,25 @@ Partial Module SoilSpringSetup
 
             ' The peak search starts below node bb(a), but VV is seeded from node 0. If no later
             ' node beats VV, iMax stays at bb(a) and MmaxExact keeps its default of 0.
-            Dim VV As Double = b.RES.M(0, a)
+            Dim VV As Double = b.RES.Moment(0, a)
             Dim iMax As Integer = b.RES.bb(a)
 
-            Vtot = b.RES.VI(b.RES.bb(a), a)
+            Vtot = b.RES.ShearI(b.RES.bb(a), a)
 
             Select Case g
                 Case -1
                     For iLoop = b.RES.bb(a) + 1 To b.NodeCount()
-                        If VV < b.RES.M(iLoop, a) Then
-                            VV = b.RES.M(iLoop, a)
-                            MmaxExact = b.RES.M(iLoop, a)
+                        If VV < b.RES.Moment(iLoop, a) Then
+                            VV = b.RES.Moment(iLoop, a)
+                            MmaxExact = b.RES.Moment(iLoop, a)
                             iMax = iLoop
                         End If
                     Next
                 Case 1
                     For iLoop = b.RES.bb(a) + 1 To b.NodeCount()
-                        If VV > b.RES.M(iLoop, a) Then
-                            VV = b.RES.M(iLoop, a)
-                            MmaxExact = b.RES.M(iLoop, a)
+                        If VV > b.RES.Moment(iLoop, a) Then
+                            VV = b.RES.Moment(iLoop, a)
+                            MmaxExact = b.RES.Moment(iLoop, a)
                             iMax = iLoop
                         End If
                     Next
@@ -298,18 +298,18 @@ EXIT1:
                     For iLoop = i1_Moment To b.NodeCount()
                         If MoTotD(iLoop) < BinaryResources.GetDouble(8) Then
                             MoTotD(iLoop) = BinaryResources.GetDouble(8)
-                            b.RES.M(iLoop, a) = BinaryResources.GetDouble(8)
-                            b.RES.VJ(iLoop, a) = BinaryResources.GetDouble(8)
-                            b.RES.VI(iLoop, a) = BinaryResources.GetDouble(8)
+                            b.RES.Moment(iLoop, a) = BinaryResources.GetDouble(8)
+                            b.RES.ShearJ(iLoop, a) = BinaryResources.GetDouble(8)
+                            b.RES.ShearI(iLoop, a) = BinaryResources.GetDouble(8)
                         End If
                     Next
                 Case 1
                     For iLoop = i1_Moment To b.NodeCount()
                         If MoTotD(iLoop) > BinaryResources.GetDouble(8) Then
                             MoTotD(iLoop) = BinaryResources.GetDouble(8)
-                            b.RES.M(iLoop, a) = BinaryResources.GetDouble(8)
-                            b.RES.VJ(iLoop, a) = BinaryResources.GetDouble(8)
-                            b.RES.VI(iLoop, a) = BinaryResources.GetDouble(8)
+                            b.RES.Moment(iLoop, a) = BinaryResources.GetDouble(8)
+                            b.RES.ShearJ(iLoop, a) = BinaryResources.GetDouble(8)
+                            b.RES.ShearI(iLoop, a) = BinaryResources.GetDouble(8)
                         End If
                     Next
             End Select
@@ -373,9 +373,9 @@ EXIT1:
             ' The slope totals in DefTot are stored in SoilStressAn, and the deflections Dz are
             ' stored in DisplacementDx.
             For iLoop = 0 To b.NodeCount()
-                b.RES.M(iLoop, a) = MoTotD(iLoop)
-                b.RES.VI(iLoop, a) = ShearTotI(iLoop)
-                b.RES.VJ(iLoop, a) = ShearTotD(iLoop)
+                b.RES.Moment(iLoop, a) = MoTotD(iLoop)
+                b.RES.ShearI(iLoop, a) = ShearTotI(iLoop)
+                b.RES.ShearJ(iLoop, a) = ShearTotD(iLoop)
                 b.SoilStressAn(iLoop, a) = DefTot(iLoop)
                 b.DisplacementDx(iLoop, a) = Dz(iLoop)
             Next

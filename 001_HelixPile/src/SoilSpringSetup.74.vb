@@ -634,7 +634,7 @@ Partial Module SoilSpringSetup
         Try
             Dim i As Integer
             For i = 1 To Section.GetNumberOfWalls
-                SetExcavationSpringsToZero(Section.Walls(i).S, Section.Walls(i).b)
+                SetExcavationSpringsToZero(Section.Walls(i).Stages, Section.Walls(i).Settings)
             Next
         Catch ex As Exception
 
@@ -680,7 +680,7 @@ Partial Module SoilSpringSetup
         Dim j As Integer
         For i = 1 To Section.GetNumberOfWalls
             For j = 1 To Section.GetNumberOfStages
-                Place_TotalSoilHorPress(Section.Walls(i).b, Section.Walls(i).S(j), j)
+                Place_TotalSoilHorPress(Section.Walls(i).Settings, Section.Walls(i).Stages(j), j)
             Next
         Next
     End Sub

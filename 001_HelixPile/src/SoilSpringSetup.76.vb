@@ -181,8 +181,8 @@ Partial Module SoilSpringSetup
             Dim TempUserCode As New SoilCodeDefaults.SoilCodeSet
             PasGEOMETRY.Return_TempUserCode(k, TempUserCode)
             For iw As Integer = 0 To PasGEOMETRY.GetNumberOfWalls Step 1
-                If PasGEOMETRY.Walls(iw).S(k).IsCalculated Then
-                    CalculateNetLoadOnWall(k, PasGEOMETRY.Walls(iw).b, PasGEOMETRY.Walls(iw).S(k), TempUserCode, 0, PasGEOMETRY.Walls(iw).MyWall)
+                If PasGEOMETRY.Walls(iw).Stages(k).IsCalculated Then
+                    CalculateNetLoadOnWall(k, PasGEOMETRY.Walls(iw).Settings, PasGEOMETRY.Walls(iw).Stages(k), TempUserCode, 0, PasGEOMETRY.Walls(iw).MyWall)
                 End If
             Next
         Next

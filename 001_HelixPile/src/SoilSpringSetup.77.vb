@@ -198,9 +198,9 @@ Partial Module SoilSpringSetup
 
         For j = 0 To Model.NodeCount()
 
-            Model.RES.M(j, iStage) = M1(j)
-            Model.RES.VI(j, iStage) = DY1(j)
-            Model.RES.VJ(j, iStage) = DY2(j)
+            Model.RES.Moment(j, iStage) = M1(j)
+            Model.RES.ShearI(j, iStage) = DY1(j)
+            Model.RES.ShearJ(j, iStage) = DY2(j)
 
             Model.SoilStressAn(j, iStage) = DY3(j)
             Model.DisplacementDx(j, iStage) = DY4(j)

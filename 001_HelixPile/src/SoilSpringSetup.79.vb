@@ -579,9 +579,9 @@ Label1:
             End If
 
             For i = 0 To FEMM.NodeCount()
-                FEMM.RES.VI(i, pt) = qv(i)
-                FEMM.RES.VJ(i, pt) = Vj(i)
-                FEMM.RES.M(i, pt) = m(i)
+                FEMM.RES.ShearI(i, pt) = qv(i)
+                FEMM.RES.ShearJ(i, pt) = Vj(i)
+                FEMM.RES.Moment(i, pt) = m(i)
                 FEMM.DisplacementDx(i, pt) = qps(i)
             Next i
 

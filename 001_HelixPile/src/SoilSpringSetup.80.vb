@@ -612,9 +612,9 @@ FindElevationLable0:
 
             For i = 0 To Solver.NodeCount()
 
-                Solver.RES.VI(i, Stage) = VI_NEW(i)
-                Solver.RES.VJ(i, Stage) = VJ_NEW(i)
-                Solver.RES.M(i, Stage) = M_NEW(i)
+                Solver.RES.ShearI(i, Stage) = VI_NEW(i)
+                Solver.RES.ShearJ(i, Stage) = VJ_NEW(i)
+                Solver.RES.Moment(i, Stage) = M_NEW(i)
 
                 Solver.DisplacementDx(i, Stage) = D_AccFlex(i)
             Next i

@@ -537,9 +537,9 @@ Partial Module SoilSpringSetup
             End If
 
             For i = BinaryResources.GetInt(1) To _DB_Model.NodeCount()
-                _DB_Model.RES.VI(i, j) = Vi(i)
-                _DB_Model.RES.VJ(i, j) = Vj(i)
-                _DB_Model.RES.M(i, j) = Mom(i)
+                _DB_Model.RES.ShearI(i, j) = Vi(i)
+                _DB_Model.RES.ShearJ(i, j) = Vj(i)
+                _DB_Model.RES.Moment(i, j) = Mom(i)
                 _DB_Model.DisplacementDx(i, j) = Defl(i)
             Next
 

@@ -620,9 +620,9 @@ Partial Module SoilSpringSetup
                 End If
 
                 For i = BinaryResources.GetInt(1) To BC.NodeCount() Step BinaryResources.GetInt(0)
-                    BC.RES.VI(i, StageIndex) = ShearI(i)
-                    BC.RES.VJ(i, StageIndex) = ShearJ(i)
-                    BC.RES.M(i, StageIndex) = Moment(i)
+                    BC.RES.ShearI(i, StageIndex) = ShearI(i)
+                    BC.RES.ShearJ(i, StageIndex) = ShearJ(i)
+                    BC.RES.Moment(i, StageIndex) = Moment(i)
                     BC.DisplacementDx(i, StageIndex) = Deflection(i)
                 Next
 

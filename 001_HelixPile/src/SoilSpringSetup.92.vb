@@ -56,7 +56,7 @@ Partial Module SoilSpringSetup
         End Select
         ' DR_Side flips the moment sign so only the moment acting toward the design side counts,
         ' e.g. M = -50 with DR_Side = 1 gives Mtop = 50.
-        Dim Mtop = Math.Max(-SI.RES.M(iToe, iStage) * wRes.DR_Side, 0) '1 is North moment is negative
+        Dim Mtop = Math.Max(-SI.RES.Moment(iToe, iStage) * wRes.DR_Side, 0) '1 is North moment is negative
         Dim bUseMtop As Boolean = True
 
         Fmob += -Mtop

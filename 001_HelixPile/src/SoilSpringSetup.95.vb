@@ -672,9 +672,9 @@ Partial Module SoilSpringSetup
 
         ' Copies results for nodes 0 through NodeCount inclusive into the solver for wall Wn.
         For i = 0 To Solver.NodeCount()
-            Solver.RES.VI(i, Wn) = Vi(i)
-            Solver.RES.VJ(i, Wn) = Vj(i)
-            Solver.RES.M(i, Wn) = Mi(i)
+            Solver.RES.ShearI(i, Wn) = Vi(i)
+            Solver.RES.ShearJ(i, Wn) = Vj(i)
+            Solver.RES.Moment(i, Wn) = Mi(i)
             Solver.DisplacementDx(i, Wn) = DX(i)
         Next
 

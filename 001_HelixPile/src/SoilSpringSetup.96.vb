@@ -34,7 +34,7 @@ Partial Module SoilSpringSetup
             k = (M1 - M2) / L
 
             V0 = -BotM(i)
-            dM = W.RES.M(i - GetInt(0), Ws) - W.RES.M(i, Ws) - (M2 * L ^ GetDouble(11) / GetDouble(11) + k * L ^ GetDouble(43) / GetDouble(92) + V0 * L)
+            dM = W.RES.Moment(i - GetInt(0), Ws) - W.RES.Moment(i, Ws) - (M2 * L ^ GetDouble(11) / GetDouble(11) + k * L ^ GetDouble(43) / GetDouble(92) + V0 * L)
 
             qi = GetInt(1)
             di = GetInt(1)
@@ -622,8 +622,8 @@ Partial Module SoilSpringSetup
         Try
 
 
-            For ii = GetInt(1) To W.RES.M.GetUpperBound(GetInt(1)) Step GetInt(0)
-                W.RES.M(ii, ws) *= nm
+            For ii = GetInt(1) To W.RES.Moment.GetUpperBound(GetInt(1)) Step GetInt(0)
+                W.RES.Moment(ii, ws) *= nm
 
             Next
 
@@ -637,9 +637,9 @@ Partial Module SoilSpringSetup
 
 
             ' The row bound comes from RES.M, so VI and VJ need at least as many rows as M.
-            For ii = GetInt(1) To W.RES.M.GetUpperBound(GetInt(1)) Step GetInt(0)
-                W.RES.VI(ii, ws) *= nm
-                W.RES.VJ(ii, ws) *= nm
+            For ii = GetInt(1) To W.RES.Moment.GetUpperBound(GetInt(1)) Step GetInt(0)
+                W.RES.ShearI(ii, ws) *= nm
+                W.RES.ShearJ(ii, ws) *= nm
 
             Next
 
@@ -655,7 +655,7 @@ Partial Module SoilSpringSetup
 
             ' The columns are walked over a different dimension than the one the inner routines
             ' use. Every column is scaled by the F_Wall of load case ws.
-            For ii = GetInt(1) To W.RES.M.GetUpperBound(GetInt(0)) Step GetInt(0)
+            For ii = GetInt(1) To W.RES.Moment.GetUpperBound(GetInt(0)) Step GetInt(0)
                 Multiply_WallM(W, ii, G.Cases(ws).F_Wall)
                 Multiply_WallV(W, ii, G.Cases(ws).F_Wall)
 

@@ -65,16 +65,16 @@ Partial Module SoilSpringSetup
         For k = 1 To loopto
             Dim sMax As Double = BinaryResources.GetDouble(8)
             Dim sMin As Double = BinaryResources.GetDouble(8)
-            For j = 1 To InputData.RES.M.GetUpperBound(0)
-                sMax = Max(((-1) * (InputData.RES.M(j, k))), sMax) / InputData.Spacing
-                sMin = Min(((-1) * (InputData.RES.M(j, k))), sMin) / InputData.Spacing
+            For j = 1 To InputData.RES.Moment.GetUpperBound(0)
+                sMax = Max(((-1) * (InputData.RES.Moment(j, k))), sMax) / InputData.Spacing
+                sMin = Min(((-1) * (InputData.RES.Moment(j, k))), sMin) / InputData.Spacing
             Next
             AllSlices(k).StrutArray(i).Mmax = sMax
             AllSlices(k).StrutArray(i).Mmin = sMin
 
             sMax = BinaryResources.GetDouble(8)
             sMin = BinaryResources.GetDouble(8)
-            For j = 1 To InputData.RES.M.GetUpperBound(0)
+            For j = 1 To InputData.RES.Moment.GetUpperBound(0)
                 sMax = Max(((InputData.DisplacementDx(j, k))), sMax)
                 sMin = Min(((InputData.DisplacementDx(j, k))), sMin)
             Next
@@ -83,9 +83,9 @@ Partial Module SoilSpringSetup
 
             sMax = BinaryResources.GetDouble(8)
             sMin = BinaryResources.GetDouble(8)
-            For j = 1 To InputData.RES.M.GetUpperBound(0)
-                sMax = Max(Abs(InputData.RES.VJ(j, k)), sMax) / InputData.Spacing
-                sMin = Max(Abs(InputData.RES.VI(j, k)), sMin) / InputData.Spacing
+            For j = 1 To InputData.RES.Moment.GetUpperBound(0)
+                sMax = Max(Abs(InputData.RES.ShearJ(j, k)), sMax) / InputData.Spacing
+                sMin = Max(Abs(InputData.RES.ShearI(j, k)), sMin) / InputData.Spacing
             Next
             AllSlices(k).StrutArray(i).Vmax = Max(sMax, sMin)
 
@@ -148,7 +148,7 @@ Partial Module SoilSpringSetup
                 If AllSlices(k).SpringIsCalculated = True Then AllSlices(k).StrutArray(i).IsGoverning = True Else AllSlices(k).StrutArray(i).IsGoverning = False
             End If
             If FEM.UseFE() = True And UnitConversions.AutoSave Then
-                If FEM.Walls(1).S(k).e = True Then AllSlices(k).StrutArray(i).IsGoverning = True Else AllSlices(k).StrutArray(i).IsGoverning = False
+                If FEM.Walls(1).Stages(k).e = True Then AllSlices(k).StrutArray(i).IsGoverning = True Else AllSlices(k).StrutArray(i).IsGoverning = False
             End If
         Next k
 

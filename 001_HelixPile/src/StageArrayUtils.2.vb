@@ -28,7 +28,7 @@ Partial Module StageArrayUtils
         End Try
 
         Try
-            Del_Stage_Wall(b.Walls(1).b, a, [aS])
+            Del_Stage_Wall(b.Walls(1).Settings, a, [aS])
         Catch ex As Exception
         End Try
 
@@ -168,7 +168,7 @@ Partial Module StageArrayUtils
 
 
         Try
-            FlowBoundaryHelpers.Set_GroundWaterEL(b.Walls(1).c, a, [aS], b, 1)
+            FlowBoundaryHelpers.Set_GroundWaterEL(b.Walls(1).GroundWater, a, [aS], b, 1)
         Catch ex As Exception
         End Try
 

@@ -67,10 +67,10 @@ Partial Module StageArrayUtils
                         ' Member forces, displacement and soil stress are in a separate Try, so
                         ' they still shift when the block above fails.
                         Try
-                            .RES.P(j, i) = .RES.P(j, k)
-                            .RES.VI(j, i) = .RES.VI(j, k)
-                            .RES.VJ(j, i) = .RES.VJ(j, k)
-                            .RES.M(j, i) = .RES.M(j, k)
+                            .RES.Pressure(j, i) = .RES.Pressure(j, k)
+                            .RES.ShearI(j, i) = .RES.ShearI(j, k)
+                            .RES.ShearJ(j, i) = .RES.ShearJ(j, k)
+                            .RES.Moment(j, i) = .RES.Moment(j, k)
                             .DisplacementDx(j, i) = .DisplacementDx(j, k)
                             .SoilStressAq(j, i) = .SoilStressAq(j, k)
                             .SoilStressAn(j, i) = .SoilStressAn(j, k)
@@ -296,7 +296,7 @@ Partial Module StageArrayUtils
                 Next
                 ' These member result arrays are resized only after all the spring arrays. A
                 ' failure in the spring loop therefore leaves them at the old stage count.
-                ReDim Preserve .RES.P(n, k)
+                ReDim Preserve .RES.Pressure(n, k)
                 ReDim Preserve .StressBb(n, k)
                 ReDim Preserve .StressBc(n, k)
                 ReDim Preserve .StressBd(n, k)
@@ -305,11 +305,11 @@ Partial Module StageArrayUtils
                 ' applies.
                 ReDim Preserve .NodeForceBf(k)
                 ReDim Preserve .NodeForceBg(k)
-                ReDim Preserve .RES.VI(n, k)
-                ReDim Preserve .RES.VJ(n, k)
+                ReDim Preserve .RES.ShearI(n, k)
+                ReDim Preserve .RES.ShearJ(n, k)
                 ReDim Preserve .RES.j(n, k)
                 ReDim Preserve .RES.k(n, k)
-                ReDim Preserve .RES.M(n, k)
+                ReDim Preserve .RES.Moment(n, k)
                 ReDim Preserve .RES.i(n, k)
                 ReDim Preserve .DisplacementDx(n, k)
                 ReDim Preserve .SoilStressAq(n, k)

@@ -25,7 +25,7 @@ Partial Module StageArrayUtils
         MyFND.Nstages = MyFND.GetNumberOfStages()
         Dim UpperStage As Integer = MyFND.Nstages
         If InsertStage = UpperStage Then
-            Dim lastStage As String = MyFND.Walls(0).S(InsertStage).Name
+            Dim lastStage As String = MyFND.Walls(0).Stages(InsertStage).Name
         End If
 
         MyFND.Nstages += 1
@@ -34,8 +34,8 @@ Partial Module StageArrayUtils
         For w As Integer = 0 To MyFND.GetNumberOfWalls()
 
             Dim StageToCopy As New StageSettings
-            MyFND.Walls(w).S(InsertStage).Copy(StageToCopy, True, True, True, True)
-            MyFND.Walls(w).S.Insert(InsertStage, StageToCopy)
+            MyFND.Walls(w).Stages(InsertStage).Copy(StageToCopy, True, True, True, True)
+            MyFND.Walls(w).Stages.Insert(InsertStage, StageToCopy)
         Next
 
         'Supports
@@ -114,10 +114,10 @@ Partial Module StageArrayUtils
             End Try
 
             Try
-                MyFND.Walls(0).S(InsertStage).Stage_StartDate = MyFND.Walls(0).S(InsertStage + 1).Stage_StartDate
-                MyFND.Walls(0).S(InsertStage).Stage_EndDate = MyFND.Walls(0).S(InsertStage + 1).Stage_StartDate
-                MyFND.Walls(0).S(InsertStage).Stage_Duration = 1
-                MyFND.Walls(0).S(InsertStage).Stage_Overlap = 1
+                MyFND.Walls(0).Stages(InsertStage).Stage_StartDate = MyFND.Walls(0).Stages(InsertStage + 1).Stage_StartDate
+                MyFND.Walls(0).Stages(InsertStage).Stage_EndDate = MyFND.Walls(0).Stages(InsertStage + 1).Stage_StartDate
+                MyFND.Walls(0).Stages(InsertStage).Stage_Duration = 1
+                MyFND.Walls(0).Stages(InsertStage).Stage_Overlap = 1
             Catch ex As Exception
             End Try
 
@@ -175,17 +175,17 @@ Partial Module StageArrayUtils
         Next
 
         'Put a default name:
-        MyFND.Walls(0).S(InsertStage).Name = "Initial Stage  " & InsertStage
+        MyFND.Walls(0).Stages(InsertStage).Name = "Initial Stage  " & InsertStage
         If InsertStage = UpperStage Then
             Dim NewStage As Integer = MyFND.GetNumberOfStages
             Dim lastStageName As String = "Final Stage  " & NewStage
-            MyFND.Walls(0).S(NewStage).Name = lastStageName
+            MyFND.Walls(0).Stages(NewStage).Name = lastStageName
         End If
 
         'Assign stage name for each wall
         If MyFND.GetNumberOfWalls > 0 Then
             For w = 1 To MyFND.GetNumberOfWalls()
-                MyFND.Walls(w).S(InsertStage).Name = MyFND.Walls(0).S(InsertStage).Name
+                MyFND.Walls(w).Stages(InsertStage).Name = MyFND.Walls(0).Stages(InsertStage).Name
             Next
         End If
 
@@ -254,7 +254,7 @@ Partial Module StageArrayUtils
         If StageFrom = StageTo Then Exit Sub
         Try
             For w = 0 To MyFND.GetNumberOfWalls
-                MyFND.Walls(w).S(StageFrom).Copy(MyFND.Walls(w).S(StageTo), True, True, True, False)
+                MyFND.Walls(w).Stages(StageFrom).Copy(MyFND.Walls(w).Stages(StageTo), True, True, True, False)
             Next
             Try
                 Dim n As Integer = MyFND.Supports2.Count - 1
@@ -360,32 +360,32 @@ Partial Module StageArrayUtils
         If Not MyFND.HasToeBerm Then
             If nwalls > 0 Then
                 i = 0
-                Recheck_StageCoord(MyFND.Walls(0).S, MyFND.Walls, JobSite, MyFND, CountryLookup.Project3D)
+                Recheck_StageCoord(MyFND.Walls(0).Stages, MyFND.Walls, JobSite, MyFND, CountryLookup.Project3D)
                 i = nwalls
-                SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).S, MyFND.Walls(i).MyWall, MyFND.Walls(i - 1).MyWall, Nothing, myFoundation.Walls, MyFND.Walls(i).nvl)
-                CopyStageSurfaceLeftSideToRight(MyFND.Walls(i).S, MyFND.Walls(i - 1).S)
+                SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).Stages, MyFND.Walls(i).MyWall, MyFND.Walls(i - 1).MyWall, Nothing, myFoundation.Walls, MyFND.Walls(i).nvl)
+                CopyStageSurfaceLeftSideToRight(MyFND.Walls(i).Stages, MyFND.Walls(i - 1).Stages)
                 '
                 For f = 0 To MyFND.GetNumberOfStages
-                    MyFND.Walls(i).S(f).RightSurface(MyFND.Walls(i).S(f).RightSurface.GetUpperBound(0)).X = JobSite.Right
+                    MyFND.Walls(i).Stages(f).RightSurface(MyFND.Walls(i).Stages(f).RightSurface.GetUpperBound(0)).X = JobSite.Right
                 Next
                 For i = nwalls - 1 To 1 Step -1
-                    SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).S, MyFND.Walls(i).MyWall, MyFND.Walls(i - 1).MyWall, MyFND.MyWall(i + 1), myFoundation.Walls, MyFND.Walls(i).nvl)
-                    CopyStageSurfaceLeftSideToRight(MyFND.Walls(i).S, MyFND.Walls(i - 1).S)
+                    SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).Stages, MyFND.Walls(i).MyWall, MyFND.Walls(i - 1).MyWall, MyFND.MyWall(i + 1), myFoundation.Walls, MyFND.Walls(i).nvl)
+                    CopyStageSurfaceLeftSideToRight(MyFND.Walls(i).Stages, MyFND.Walls(i - 1).Stages)
                 Next
                 i = 0
-                SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).S, MyFND.Walls(i).MyWall, Nothing, MyFND.MyWall(i + 1), myFoundation.Walls, MyFND.Walls(i).nvl)
-                CopyStageSurfaceRightSideToLeft(MyFND.Walls(i).S, MyFND.Walls(i + 1).S)
+                SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).Stages, MyFND.Walls(i).MyWall, Nothing, MyFND.MyWall(i + 1), myFoundation.Walls, MyFND.Walls(i).nvl)
+                CopyStageSurfaceRightSideToLeft(MyFND.Walls(i).Stages, MyFND.Walls(i + 1).Stages)
             Else
                 i = 0
-                Recheck_StageCoord(MyFND.Walls(i).S, MyFND.Walls, JobSite, MyFND, CountryLookup.Project3D)
-                SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).S, MyFND.Walls(i).MyWall, Nothing, Nothing, myFoundation.Walls, MyFND.Walls(i).nvl)
+                Recheck_StageCoord(MyFND.Walls(i).Stages, MyFND.Walls, JobSite, MyFND, CountryLookup.Project3D)
+                SummaryTableBuilder.Recheck_StagePoints_OneWall(MyFND.Walls(i).Stages, MyFND.Walls(i).MyWall, Nothing, Nothing, myFoundation.Walls, MyFND.Walls(i).nvl)
 
             End If
             If MyFND.Walls(0).MyWall.UseRT_Wall Then
-                WallStressCalculator.Recheck_StagePoints_RT_Wall(MyFND.Walls(0).S, MyFND.Walls(0).nvl, MyFND.Walls(0).MyWall)
+                WallStressCalculator.Recheck_StagePoints_RT_Wall(MyFND.Walls(0).Stages, MyFND.Walls(0).nvl, MyFND.Walls(0).MyWall)
                 If MyFND.UseRightWall Then
                     For j = 0 To MyFND.GetNumberOfStages()
-                        Copy_Surface(MyFND.Walls(0).S(j).RightSurface, MyFND.Walls(1).S(j).LeftSurface)
+                        Copy_Surface(MyFND.Walls(0).Stages(j).RightSurface, MyFND.Walls(1).Stages(j).LeftSurface)
                     Next
                 End If
             End If
@@ -393,15 +393,15 @@ Partial Module StageArrayUtils
             If MyFND.GetNumberOfWalls > 0 Then
                 For i = 1 To MyFND.GetNumberOfWalls()
                     If MyFND.Walls(i).MyWall.UseRT_Wall Then
-                        WallStressCalculator.Recheck_StagePoints_RT_Wall(MyFND.Walls(i).S, MyFND.Walls(i).nvl, MyFND.Walls(i).MyWall)
+                        WallStressCalculator.Recheck_StagePoints_RT_Wall(MyFND.Walls(i).Stages, MyFND.Walls(i).nvl, MyFND.Walls(i).MyWall)
                         For j = 0 To MyFND.GetNumberOfStages()
-                            Copy_Surface(MyFND.Walls(i).S(j).LeftSurface, MyFND.Walls(i - 1).S(j).RightSurface)
+                            Copy_Surface(MyFND.Walls(i).Stages(j).LeftSurface, MyFND.Walls(i - 1).Stages(j).RightSurface)
                         Next
                         If i < MyFND.GetNumberOfWalls Then
 
 
                             For j = 0 To MyFND.GetNumberOfStages()
-                                Copy_Surface(MyFND.Walls(i - 1).S(j).RightSurface, MyFND.Walls(i).S(j).LeftSurface)
+                                Copy_Surface(MyFND.Walls(i - 1).Stages(j).RightSurface, MyFND.Walls(i).Stages(j).LeftSurface)
                             Next
                         End If
                     End If
@@ -412,7 +412,7 @@ Partial Module StageArrayUtils
 
         'Adjust Soil Anchor
         Try
-            Recheck_SupportLengths(MyFND.Supports2, MyFND.Walls(0).S, MyFND.ProjectInfo, MyFND, CountryLookup.Project3D)
+            Recheck_SupportLengths(MyFND.Supports2, MyFND.Walls(0).Stages, MyFND.ProjectInfo, MyFND, CountryLookup.Project3D)
         Catch ex As Exception
 
         End Try
@@ -420,7 +420,7 @@ Partial Module StageArrayUtils
 
         'Sur-Charges
         Try
-            Recheck_SurchargeXY(MyFND.Surcharges, JobSite, MyFND.Walls(0).S(0), MyFND, CountryLookup.Project3D)
+            Recheck_SurchargeXY(MyFND.Surcharges, JobSite, MyFND.Walls(0).Stages(0), MyFND, CountryLookup.Project3D)
         Catch ex As Exception
             'Skip
         End Try
@@ -447,7 +447,7 @@ Partial Module StageArrayUtils
         Try
             If MyFND.LineLoads.Count = 0 Then Exit Try
             Dim n As Integer = MyFND.LineLoads.Count - 1
-            Recheck_LineLoadXY(MyFND.LineLoads, JobSite, MyFND.Walls(0).S(0), MyFND)
+            Recheck_LineLoadXY(MyFND.LineLoads, JobSite, MyFND.Walls(0).Stages(0), MyFND)
         Catch ex As Exception
             'skip
         End Try
@@ -475,11 +475,11 @@ Partial Module StageArrayUtils
 
         'Ground water
 
-        FlowBoundaryHelpers.Set_GroundWaterEL(MyFND.Walls(0).c, 0, MyFND.GetNumberOfStages, MyFND, 0)
+        FlowBoundaryHelpers.Set_GroundWaterEL(MyFND.Walls(0).GroundWater, 0, MyFND.GetNumberOfStages, MyFND, 0)
         If MyFND.GetNumberOfWalls() > 0 Then
             For i = 1 To MyFND.GetNumberOfWalls()
                 For j = 0 To MyFND.GetNumberOfStages()
-                    If Not MyFND.Walls(i).S(j).UseDifferentCenterWaterEL Then
+                    If Not MyFND.Walls(i).Stages(j).UseDifferentCenterWaterEL Then
                         MyFND.Water(i, j).Z = MyFND.Water(i - 1, j).PrimaryValue
                     End If
                 Next

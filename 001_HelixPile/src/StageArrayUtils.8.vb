@@ -60,7 +60,7 @@ Partial Module StageArrayUtils
         Dim SurchargeOffset As Double
         If [When].UseRightWall And [When].GetNumberOfWalls > 0 Then
             Dim LastWallIndex As Integer = [When].GetNumberOfWalls
-            ProjectRight = [When].Walls(LastWallIndex).S(0).RightSurface([When].Walls(LastWallIndex).S(0).RightSurface.GetUpperBound(0)).X
+            ProjectRight = [When].Walls(LastWallIndex).Stages(0).RightSurface([When].Walls(LastWallIndex).Stages(0).RightSurface.GetUpperBound(0)).X
         End If
 line1:
         For i = 0 To Surcharges.Count - 1
@@ -77,8 +77,8 @@ line1:
 
                     Dim WA As List(Of Integer) = [When].ListOfWallsAtX(0.5 * (Surcharges(i).GetX(0) + Surcharges(i).GetX(1)), 0)
 
-                    SurchargeLeft = [When].Walls(WA(0)).S(0).LeftSurface(0).X
-                    SurchargeRight = [When].Walls(WA(0)).S(0).GetRightXLimit
+                    SurchargeLeft = [When].Walls(WA(0)).Stages(0).LeftSurface(0).X
+                    SurchargeRight = [When].Walls(WA(0)).Stages(0).GetRightXLimit
 
                     SClosestFace = WA(0)
 
@@ -137,7 +137,7 @@ line1:
             Next i
             Exit Sub
         End If
-        ProjectRight = [When].Walls(1).S(0).RightSurface([When].Walls(1).S(0).RightSurface.GetUpperBound(0)).X
+        ProjectRight = [When].Walls(1).Stages(0).RightSurface([When].Walls(1).Stages(0).RightSurface.GetUpperBound(0)).X
         For i = 0 To j
 
             Dim WallAffect As Integer = 0
@@ -198,10 +198,10 @@ line1:
             For L = 0 To [When].GetNumberOfStages
                 For j = 0 To [When].GetNumberOfWalls
                     If j = 0 Then
-                        [When].Walls(j).S(L).WaterData.PrimaryValue = [When].Walls(j).S(L).WaterData.Z
+                        [When].Walls(j).Stages(L).WaterData.PrimaryValue = [When].Walls(j).Stages(L).WaterData.Z
                     Else
-                        [When].Walls(j).S(L).WaterData.Z = [When].Walls(0).S(L).WaterData.Z
-                        [When].Walls(j).S(L).WaterData.PrimaryValue = [When].Walls(j).S(L).WaterData.Z
+                        [When].Walls(j).Stages(L).WaterData.Z = [When].Walls(0).Stages(L).WaterData.Z
+                        [When].Walls(j).Stages(L).WaterData.PrimaryValue = [When].Walls(j).Stages(L).WaterData.Z
                     End If
                 Next
             Next
@@ -210,7 +210,7 @@ line1:
         'This Sub deal with the case when there is a model change ( U/D values change of a wall)
 
         Try
-            If Water = 0 Then FlowBoundaryHelpers.Set_GroundWaterEL([When].Walls(0).c, 0, [When].GetNumberOfStages, [When], 0)
+            If Water = 0 Then FlowBoundaryHelpers.Set_GroundWaterEL([When].Walls(0).GroundWater, 0, [When].GetNumberOfStages, [When], 0)
         Catch ex As Exception
 
         End Try
@@ -224,10 +224,10 @@ line1:
                     Next
 
                     If Water > 0 Then
-                        FlowBoundaryHelpers.Set_GroundWaterEL([When].Walls(j).c, 0, [When].GetNumberOfStages, [When], Water)
+                        FlowBoundaryHelpers.Set_GroundWaterEL([When].Walls(j).GroundWater, 0, [When].GetNumberOfStages, [When], Water)
                     End If
                     For L = 0 To [When].GetNumberOfStages
-                        If Not [When].Walls(j).S(L).UseDifferentCenterWaterEL Then
+                        If Not [When].Walls(j).Stages(L).UseDifferentCenterWaterEL Then
                             [When].Water(j, L).Z = [When].Water(j - 1, L).PrimaryValue
                         End If
                     Next

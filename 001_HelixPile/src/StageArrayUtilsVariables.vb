@@ -207,7 +207,7 @@ Partial Module StageArrayUtils
         ' Both loops run up to the returned values inclusive.
         For wallIndex As Integer = 0 To design.GetNumberOfWalls()
             For stageIndex As Integer = 0 To design.GetNumberOfStages()
-                SetUpBasicSPW(design.Walls(wallIndex).S(stageIndex))
+                SetUpBasicSPW(design.Walls(wallIndex).Stages(stageIndex))
             Next
         Next
         ' This setup keeps no anchors, so any existing ones are removed.

@@ -1238,11 +1238,11 @@ Module StrutFunctions
                 Dim mySoils As New FormulaFormatting.FractionBuilder
                 Dim fSoil As Double = BinaryResources.GetDouble(9)
                 MyStruts.Overstress = fSoil
-                If Sh(ifromia).Walls(0).S(nailIndex).SoilCode_Use Or Sh(ifromia).Walls(0).S(nailIndex).UseMultipleCodes Then
+                If Sh(ifromia).Walls(0).Stages(nailIndex).SoilCode_Use Or Sh(ifromia).Walls(0).Stages(nailIndex).UseMultipleCodes Then
                     Dim mySoils2 As New SoilCodeDefaults.SoilCodeSet
                     SoilCodeDefaults.Reset_SoilCode(mySoils2)
 
-                    Sh(ifromia).Return_TempUserCode(nailIndex, Sh(ifromia).Walls(0).S(nailIndex).SoilCode_Index, mySoils2)
+                    Sh(ifromia).Return_TempUserCode(nailIndex, Sh(ifromia).Walls(0).Stages(nailIndex).SoilCode_Index, mySoils2)
                     fSoil = mySoils2.Cases(0).F_LV
                     Sh(ifromia).SetBeamCheckOverstress(mySoils2.Cases(0), MyStruts)
                 End If

@@ -71,10 +71,10 @@ Partial Module StrutHelpers
                 Dim userTempCode As New SoilCodeDefaults.SoilCodeSet
                 SoilCodeDefaults.Reset_SoilCode(userTempCode)
                 Dim XS As Integer = Math.Min(xStage, MyGeotech.GetNumberOfStages)
-                If MyGeotech.Walls(0).S(XS).UseWallFS Then
-                    val = MyGeotech.Walls(0).S(xStage).FS_STR_Wall
+                If MyGeotech.Walls(0).Stages(XS).UseWallFS Then
+                    val = MyGeotech.Walls(0).Stages(xStage).FS_STR_Wall
                 End If
-                If MyGeotech.Walls(0).S(0).UseMultipleCodes = True Or MyGeotech.Walls(0).S(XS).SoilCode_Use = True Then
+                If MyGeotech.Walls(0).Stages(0).UseMultipleCodes = True Or MyGeotech.Walls(0).Stages(XS).SoilCode_Use = True Then
                     tempFINcode = MyGeotech.Return_CurrentUserSoilCode
                     MyGeotech.Return_TempUserCode(XS, tempFINcode, userTempCode)
                     Dim bUseWallFS As Boolean = userTempCode.Cases(0).UseWallFS

@@ -171,16 +171,16 @@ Partial Module SummaryTableBuilder
 
                     For iStages = 0 To tmpNumStages
 
-                        If MyWallsArray(jjj).Walls(0).S(iStages).SD_UpliftSafety And MyWallsArray(jjj).Walls(0).S(iStages).UpliftFactorOfSafety_Available Then
-                            tmpResults = Math.Max(tmpResults, MyWallsArray(jjj).Walls(0).S(iStages).UpliftFactorOfSafety)
+                        If MyWallsArray(jjj).Walls(0).Stages(iStages).SD_UpliftSafety And MyWallsArray(jjj).Walls(0).Stages(iStages).UpliftFactorOfSafety_Available Then
+                            tmpResults = Math.Max(tmpResults, MyWallsArray(jjj).Walls(0).Stages(iStages).UpliftFactorOfSafety)
 
                         End If
 
                         If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
 
-                            If MyWallsArray(jjj).Walls(1).S(iStages).SD_UpliftSafety And MyWallsArray(jjj).Walls(1).S(iStages).UpliftFactorOfSafety_Available Then
+                            If MyWallsArray(jjj).Walls(1).Stages(iStages).SD_UpliftSafety And MyWallsArray(jjj).Walls(1).Stages(iStages).UpliftFactorOfSafety_Available Then
 
-                                tmpResults = Math.Max(tmpResults, MyWallsArray(jjj).Walls(1).S(iStages).UpliftFactorOfSafety)
+                                tmpResults = Math.Max(tmpResults, MyWallsArray(jjj).Walls(1).Stages(iStages).UpliftFactorOfSafety)
                             End If
 
                         End If
@@ -682,8 +682,8 @@ Partial Module SummaryTableBuilder
 
                             For iWalls = 0 To MyWallsArray(jjj).GetNumberOfWalls()
 
-                                If MyWallsArray(jjj).Walls(iWalls).S(iStages).Calculate_BasalFS And MyWallsArray(jjj).Walls(iWalls).S(iStages).SD_z_FSfirstWallBaseStability AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).S(iStages).FS_BasalStability) Then
-                                    Max_FS_BasalFin = Math.Min(Max_FS_BasalFin, MyWallsArray(jjj).Walls(iWalls).S(iStages).FS_BasalStability)
+                                If MyWallsArray(jjj).Walls(iWalls).Stages(iStages).Calculate_BasalFS And MyWallsArray(jjj).Walls(iWalls).Stages(iStages).SD_z_FSfirstWallBaseStability AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).Stages(iStages).FS_BasalStability) Then
+                                    Max_FS_BasalFin = Math.Min(Max_FS_BasalFin, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).FS_BasalStability)
 
                                 End If
 
@@ -716,8 +716,8 @@ Partial Module SummaryTableBuilder
 
                                 For iWalls = 0 To MyWallsArray(jjj).GetNumberOfWalls()
 
-                                    If MyWallsArray(jjj).Walls(iWalls).S(iStages).Use_FS_PAS AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).S(iStages).GeneralBasalstabFS_PAS_BeginningOfTheStage) Then
-                                        Max_FS_BasalConv = Math.Min(Max_FS_BasalConv, MyWallsArray(jjj).Walls(iWalls).S(iStages).GeneralBasalstabFS_PAS_BeginningOfTheStage)
+                                    If MyWallsArray(jjj).Walls(iWalls).Stages(iStages).Use_FS_PAS AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).Stages(iStages).GeneralBasalstabFS_PAS_BeginningOfTheStage) Then
+                                        Max_FS_BasalConv = Math.Min(Max_FS_BasalConv, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).GeneralBasalstabFS_PAS_BeginningOfTheStage)
                                     End If
 
                                 Next
@@ -744,8 +744,8 @@ Partial Module SummaryTableBuilder
 
                                 For iWalls = 0 To MyWallsArray(jjj).GetNumberOfWalls()
 
-                                    If MyWallsArray(jjj).Walls(iWalls).S(iStages).Use_FS_ROT AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).S(iStages).BasalStabilityRotationalBasalSlidingFS_ROT) Then
-                                        Max_FS_RotBase = Math.Min(Max_FS_RotBase, MyWallsArray(jjj).Walls(iWalls).S(iStages).BasalStabilityRotationalBasalSlidingFS_ROT)
+                                    If MyWallsArray(jjj).Walls(iWalls).Stages(iStages).Use_FS_ROT AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).Stages(iStages).BasalStabilityRotationalBasalSlidingFS_ROT) Then
+                                        Max_FS_RotBase = Math.Min(Max_FS_RotBase, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).BasalStabilityRotationalBasalSlidingFS_ROT)
 
                                     End If
 
@@ -774,8 +774,8 @@ Partial Module SummaryTableBuilder
                                 For iWalls = 0 To MyWallsArray(jjj).GetNumberOfWalls()
 
 
-                                    If MyWallsArray(jjj).Walls(iWalls).S(iStages).Use_FS_Embed AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).S(iStages).Embed_FS_Embed) Then
-                                        Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(iWalls).S(iStages).Embed_FS_Embed)
+                                    If MyWallsArray(jjj).Walls(iWalls).Stages(iStages).Use_FS_Embed AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).Stages(iStages).Embed_FS_Embed) Then
+                                        Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).Embed_FS_Embed)
 
                                     End If
 
@@ -816,10 +816,10 @@ Partial Module SummaryTableBuilder
                         ExcvCalcExists = False
 
                         For iStages = 0 To MyWallsArray(jjj).GetNumberOfStages()
-                            If MyWallsArray(jjj).Walls(0).S(iStages).SpringIsCalculated Then
-                                If MyWallsArray(jjj).Walls(0).S(iStages).Use_Zcut Then
+                            If MyWallsArray(jjj).Walls(0).Stages(iStages).SpringIsCalculated Then
+                                If MyWallsArray(jjj).Walls(0).Stages(iStages).Use_Zcut Then
 
-                                    ResultsTemp = Math.Max(ResultsTemp, MyWallsArray(jjj).Walls(0).S(iStages).Zcut)
+                                    ResultsTemp = Math.Max(ResultsTemp, MyWallsArray(jjj).Walls(0).Stages(iStages).Zcut)
                                     ExcvCalcExists = True
                                     If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
                                         ResultsTemp = Math.Max(ResultsTemp, MyWallsArray(jjj).Walls(1).MyWall.Top - MyWallsArray(jjj).Walls(1).MyWall.L)
@@ -844,15 +844,15 @@ Partial Module SummaryTableBuilder
 
                             For iStages = 0 To tmpNumStages
 
-                                If MyWallsArray(jjj).Walls(0).S(iStages).SpringIsCalculated Then
-                                    If Not Double.IsNaN(MyWallsArray(jjj).Walls(0).S(iStages).FSrotBasAnchorAtTheBeginning) Then
-                                        Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(0).S(iStages).FSrotBasAnchorAtTheBeginning)
+                                If MyWallsArray(jjj).Walls(0).Stages(iStages).SpringIsCalculated Then
+                                    If Not Double.IsNaN(MyWallsArray(jjj).Walls(0).Stages(iStages).FSrotBasAnchorAtTheBeginning) Then
+                                        Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(0).Stages(iStages).FSrotBasAnchorAtTheBeginning)
                                     End If
 
                                     If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
 
-                                        If Not Double.IsNaN(MyWallsArray(jjj).Walls(1).S(iStages).FSrotBasAnchorAtTheBeginning) Then
-                                            Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(1).S(iStages).FSrotBasAnchorAtTheBeginning)
+                                        If Not Double.IsNaN(MyWallsArray(jjj).Walls(1).Stages(iStages).FSrotBasAnchorAtTheBeginning) Then
+                                            Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(1).Stages(iStages).FSrotBasAnchorAtTheBeginning)
                                         End If
                                     End If
 
@@ -877,15 +877,15 @@ Partial Module SummaryTableBuilder
 
                             For iStages = 0 To tmpNumStages
 
-                                If MyWallsArray(jjj).Walls(0).S(iStages).SpringIsCalculated Then
-                                    If Not Double.IsNaN(MyWallsArray(jjj).Walls(0).S(iStages).FSvert) Then
-                                        Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(0).S(iStages).FSvert)
+                                If MyWallsArray(jjj).Walls(0).Stages(iStages).SpringIsCalculated Then
+                                    If Not Double.IsNaN(MyWallsArray(jjj).Walls(0).Stages(iStages).FSvert) Then
+                                        Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(0).Stages(iStages).FSvert)
                                     End If
 
                                     If MyWallsArray(jjj).GetNumberOfWalls() > 0 Then
 
-                                        If Not Double.IsNaN(MyWallsArray(jjj).Walls(1).S(iStages).FSvert) Then
-                                            Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(1).S(iStages).FSvert)
+                                        If Not Double.IsNaN(MyWallsArray(jjj).Walls(1).Stages(iStages).FSvert) Then
+                                            Max_FS_Penetration = Math.Min(Max_FS_Penetration, MyWallsArray(jjj).Walls(1).Stages(iStages).FSvert)
                                         End If
                                     End If
 
@@ -937,8 +937,8 @@ Partial Module SummaryTableBuilder
                     For iStages = 0 To tmpNumStages
 
                         For iWalls = 0 To MyWallsArray(jjj).GetNumberOfWalls()
-                            If MyWallsArray(jjj).Walls(iWalls).S(iStages).FE_CircularStabilityCheck AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).S(iStages).FE_FS_Circular) Then
-                                Max_FS_CircStab = Math.Min(Max_FS_CircStab, MyWallsArray(jjj).Walls(iWalls).S(iStages).FE_FS_Circular)
+                            If MyWallsArray(jjj).Walls(iWalls).Stages(iStages).FE_CircularStabilityCheck AndAlso Not Double.IsNaN(MyWallsArray(jjj).Walls(iWalls).Stages(iStages).FE_FS_Circular) Then
+                                Max_FS_CircStab = Math.Min(Max_FS_CircStab, MyWallsArray(jjj).Walls(iWalls).Stages(iStages).FE_FS_Circular)
                             End If
                         Next
                     Next
@@ -959,8 +959,8 @@ Partial Module SummaryTableBuilder
                     tmpNumStages = MyWallsArray(jjj).GetNumberOfStages()
 
                     For iStages = 0 To tmpNumStages
-                        If MyWallsArray(jjj).Walls(0).S(iStages).MaxDisplacement > 0 Then
-                            MaxStageDisplacement = Math.Max(MaxStageDisplacement, MyWallsArray(jjj).Walls(0).S(iStages).MaxDisplacement)
+                        If MyWallsArray(jjj).Walls(0).Stages(iStages).MaxDisplacement > 0 Then
+                            MaxStageDisplacement = Math.Max(MaxStageDisplacement, MyWallsArray(jjj).Walls(0).Stages(iStages).MaxDisplacement)
                         End If
                     Next
 
@@ -981,8 +981,8 @@ Partial Module SummaryTableBuilder
                     tmpNumStages = MyWallsArray(jjj).GetNumberOfStages()
 
                     For iStages = 0 To tmpNumStages
-                        If MyWallsArray(jjj).Walls(0).S(iStages).UseSlopeStability Then
-                            MinSlopeFS = Math.Min(MinSlopeFS, MyWallsArray(jjj).Walls(0).S(iStages).SlopeStability.MinFS)
+                        If MyWallsArray(jjj).Walls(0).Stages(iStages).UseSlopeStability Then
+                            MinSlopeFS = Math.Min(MinSlopeFS, MyWallsArray(jjj).Walls(0).Stages(iStages).SlopeStability.MinFS)
                         End If
                     Next
 
@@ -999,8 +999,8 @@ Partial Module SummaryTableBuilder
                 Try
 
                     tmpMyReportLine = tmpMyReportLine + 1
-                    If MyWallsArray(jjj).Walls(0).S(MyWallsArray(jjj).GetNumberOfStages()).HasSettlementResult Then
-                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).S(MyWallsArray(jjj).GetNumberOfStages()).SettlementResult.MaxSettlement, 0)
+                    If MyWallsArray(jjj).Walls(0).Stages(MyWallsArray(jjj).GetNumberOfStages()).HasSettlementResult Then
+                        oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MyWallsArray(jjj).Walls(0).Stages(MyWallsArray(jjj).GetNumberOfStages()).SettlementResult.MaxSettlement, 0)
                     Else
                         oSummaryArray(tmpMyReportLine, jjj) = TextDecoder.Decode("", 58851)
                     End If
@@ -1016,8 +1016,8 @@ Partial Module SummaryTableBuilder
                     oSummaryArray(tmpMyReportLine, jjj) = TextDecoder.Decode("", 58851)
 
                     For iStages = 0 To MyWallsArray(jjj).GetNumberOfStages()
-                        If MyWallsArray(jjj).Walls(0).S(iStages).SpringIsCalculated AndAlso MyWallsArray(jjj).Walls(0).S(iStages).UseRingCheck Then
-                            MinRingFS = Math.Min(MinRingFS, MyWallsArray(jjj).Walls(0).S(iStages).RingFS)
+                        If MyWallsArray(jjj).Walls(0).Stages(iStages).SpringIsCalculated AndAlso MyWallsArray(jjj).Walls(0).Stages(iStages).UseRingCheck Then
+                            MinRingFS = Math.Min(MinRingFS, MyWallsArray(jjj).Walls(0).Stages(iStages).RingFS)
                             oSummaryArray(tmpMyReportLine, jjj) = Math.Round(MinRingFS, 2)
                         End If
                     Next

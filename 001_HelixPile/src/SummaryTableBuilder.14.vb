@@ -7,7 +7,7 @@ Partial Module SummaryTableBuilder
         Dim Jsa As Integer
         Dim USEZcut As Boolean
         For i = 0 To nPHs
-            MySoilArray(0, i) = MySoil.Walls(0).S.Item(i).Name
+            MySoilArray(0, i) = MySoil.Walls(0).Stages.Item(i).Name
             If MySoil.IsCalculated = True Then
                 Dim MomentMax As Double = 0
                 Dim ForceMax As Double = 0
@@ -16,9 +16,9 @@ Partial Module SummaryTableBuilder
                 Dim LevelXC As Double
                 Try
                     StringMinFS = "Nay"
-                    If MySoil.Walls(0).S.Item(i).IsCalculated = True Then StringMinFS = "Yea" Else StringMinFS = "Nay"
+                    If MySoil.Walls(0).Stages.Item(i).IsCalculated = True Then StringMinFS = "Yea" Else StringMinFS = "Nay"
                     If MySoil.UseSprings = True Then
-                        If MySoil.Walls(0).S.Item(i).SpringIsCalculated = True Then StringMinFS = "Yea" Else StringMinFS = "Nay"
+                        If MySoil.Walls(0).Stages.Item(i).SpringIsCalculated = True Then StringMinFS = "Yea" Else StringMinFS = "Nay"
                     End If
                     MySoilArray(nDS, i) = StringMinFS
                 Catch ex As Exception
@@ -33,16 +33,16 @@ Partial Module SummaryTableBuilder
                 Else
                     nDS += 1
                     Dim MomentMax2 As Double = 0
-                    For Jsa = 0 To MySoil.Walls(CurrentWallIndex).b.dx.GetUpperBound(0)
-                        If Math.Abs(MySoil.Walls(CurrentWallIndex).b.dx(Jsa, i)) > Math.Abs(MomentMax2) Then MomentMax2 = MySoil.Walls(CurrentWallIndex).b.dx(Jsa, i)
+                    For Jsa = 0 To MySoil.Walls(CurrentWallIndex).Settings.dx.GetUpperBound(0)
+                        If Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.dx(Jsa, i)) > Math.Abs(MomentMax2) Then MomentMax2 = MySoil.Walls(CurrentWallIndex).Settings.dx(Jsa, i)
                     Next
                     MomentMax2 = Math.Round(MomentMax2, 3)
                     MySoilArray(nDS, i) = MomentMax2
                     nDS += 1
                     StringMinFS = "Nay"
                     Dim surfacePressureMax As Double = 0.0F
-                    If MySoil.Walls(CurrentWallIndex).S.Item(i).df And MySoil.Walls(CurrentWallIndex).S.Item(i).dx Then
-                        surfacePressureMax = Math.Max(surfacePressureMax, MySoil.Walls(CurrentWallIndex).S.Item(i).dy)
+                    If MySoil.Walls(CurrentWallIndex).Stages.Item(i).df And MySoil.Walls(CurrentWallIndex).Stages.Item(i).dx Then
+                        surfacePressureMax = Math.Max(surfacePressureMax, MySoil.Walls(CurrentWallIndex).Stages.Item(i).dy)
                     End If
                     surfacePressureMax = Math.Round(surfacePressureMax, 3)
                     If surfacePressureMax <> 0.0F Then
@@ -50,7 +50,7 @@ Partial Module SummaryTableBuilder
                     End If
                     MySoilArray(nDS, i) = StringMinFS
                     nDS += 1
-                    MomentMax = Math.Max(Math.Abs(MySoil.Walls(CurrentWallIndex).b.RES.cw(i)), Math.Abs(MySoil.Walls(CurrentWallIndex).b.RES.cx(i))) / MySoil.Walls(CurrentWallIndex).MyWall.S
+                    MomentMax = Math.Max(Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cw(i)), Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cx(i))) / MySoil.Walls(CurrentWallIndex).MyWall.S
                     ForceMax = 0
                     If IsMainWall = True Then
                         BeamDrawing.WallElement_ReturnCriticalValues(ForceMax, MomentMax, 1, i, MySoil.Anchors, CurrentWallIndex, False, True, False, False, False, ME_GV)
@@ -59,7 +59,7 @@ Partial Module SummaryTableBuilder
                     MomentMax = Math.Round(MomentMax, 3)
                     MySoilArray(nDS, i) = MomentMax
                     nDS += 1
-                    MomentMax = Math.Max(Math.Abs(MySoil.Walls(CurrentWallIndex).b.RES.cw(i)), Math.Abs(MySoil.Walls(CurrentWallIndex).b.RES.cx(i)))
+                    MomentMax = Math.Max(Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cw(i)), Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cx(i)))
                     ForceMax = 0.0F
                     If IsMainWall = True Then
                         BeamDrawing.WallElement_ReturnCriticalValues(ForceMax, MomentMax, 1, i, MySoil.Anchors, CurrentWallIndex, False, True, False, False, True, ME_GV)
@@ -70,7 +70,7 @@ Partial Module SummaryTableBuilder
                     nDS += 1
                     'Τέμνουσα
                     ForceMax = 0
-                    MomentMax = Math.Max(Math.Abs(MySoil.Walls(CurrentWallIndex).b.RES.cy(i)), Math.Abs(MySoil.Walls(CurrentWallIndex).b.RES.cz(i))) / MySoil.Walls(CurrentWallIndex).MyWall.S
+                    MomentMax = Math.Max(Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cy(i)), Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cz(i))) / MySoil.Walls(CurrentWallIndex).MyWall.S
                     If IsMainWall = True Then
                         BeamDrawing.WallElement_ReturnCriticalValues(ForceMax, MomentMax, 3, i, MySoil.Anchors, CurrentWallIndex, False, True, False, False, False, ME_GV)
                         MomentMax = Math.Max(MomentMax, Math.Abs(ForceMax))
@@ -79,7 +79,7 @@ Partial Module SummaryTableBuilder
                     MySoilArray(nDS, i) = MomentMax
                     nDS += 1
                     ForceMax = 0.0F
-                    MomentMax = Math.Max(Math.Abs(MySoil.Walls(CurrentWallIndex).b.RES.cy(i)), Math.Abs(MySoil.Walls(CurrentWallIndex).b.RES.cz(i)))
+                    MomentMax = Math.Max(Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cy(i)), Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.cz(i)))
                     If IsMainWall = True Then
                         BeamDrawing.WallElement_ReturnCriticalValues(ForceMax, MomentMax, 3, i, MySoil.Anchors, CurrentWallIndex, False, True, False, False, True, ME_GV)
                         MomentMax = Math.Max(MomentMax, Math.Abs(ForceMax))
@@ -90,8 +90,8 @@ Partial Module SummaryTableBuilder
                     MomentMax = 0.0F
                     'MAX Stress Check
                     If MySoil.DoNotPerformStructuralDesign = False Then
-                        For Jsa = 0 To MySoil.Walls(CurrentWallIndex).b.RES.StressCheck.GetUpperBound(0)
-                            If MySoil.Walls(CurrentWallIndex).b.RES.StressCheck(Jsa, i) > MomentMax Then MomentMax = MySoil.Walls(CurrentWallIndex).b.RES.StressCheck(Jsa, i)
+                        For Jsa = 0 To MySoil.Walls(CurrentWallIndex).Settings.RES.StressCheck.GetUpperBound(0)
+                            If MySoil.Walls(CurrentWallIndex).Settings.RES.StressCheck(Jsa, i) > MomentMax Then MomentMax = MySoil.Walls(CurrentWallIndex).Settings.RES.StressCheck(Jsa, i)
                         Next
                         If IsMainWall = True Then BeamDrawing.WallElement_ReturnCriticalValues(ForceMax, MomentMax, 76, i, MySoil.Anchors, CurrentWallIndex, False, True, False, False, True, ME_GV)
                         MomentMax = Math.Round(MomentMax, 2)
@@ -99,13 +99,13 @@ Partial Module SummaryTableBuilder
                         nDS += 1
                         MomentMax = 0.0F
                         Dim LevelH As Double = (MySoil.Walls(CurrentWallIndex).MyWall.Top - MySoil.Walls(CurrentWallIndex).MyWall.L)
-                        For Jsa = 0 To MySoil.Walls(CurrentWallIndex).b.RES.M.GetUpperBound(0)
-                            If (MySoil.Walls(CurrentWallIndex).b.RES.EL(Jsa) <= MySoil.Walls(0).MyWall.Top) And (MySoil.Walls(CurrentWallIndex).b.RES.EL(Jsa) > LevelH) Then
+                        For Jsa = 0 To MySoil.Walls(CurrentWallIndex).Settings.RES.M.GetUpperBound(0)
+                            If (MySoil.Walls(CurrentWallIndex).Settings.RES.EL(Jsa) <= MySoil.Walls(0).MyWall.Top) And (MySoil.Walls(CurrentWallIndex).Settings.RES.EL(Jsa) > LevelH) Then
                                 Try
-                                    If MySoil.Walls(CurrentWallIndex).b.RES.M(Jsa, i) <= 0.0F Then
-                                        ForceMax = Math.Abs(MySoil.Walls(CurrentWallIndex).b.RES.M(Jsa, i) / MySoil.Walls(CurrentWallIndex).b.RES.e(Jsa, i))
+                                    If MySoil.Walls(CurrentWallIndex).Settings.RES.M(Jsa, i) <= 0.0F Then
+                                        ForceMax = Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.M(Jsa, i) / MySoil.Walls(CurrentWallIndex).Settings.RES.e(Jsa, i))
                                     Else
-                                        ForceMax = Math.Abs(MySoil.Walls(CurrentWallIndex).b.RES.M(Jsa, i) / MySoil.Walls(CurrentWallIndex).b.RES.d(Jsa, i))
+                                        ForceMax = Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.M(Jsa, i) / MySoil.Walls(CurrentWallIndex).Settings.RES.d(Jsa, i))
                                     End If
                                 Catch ex As Exception
                                     ForceMax = Double.MaxValue
@@ -119,16 +119,16 @@ Partial Module SummaryTableBuilder
                         nDS += 1
                         'Max Stress Check V
                         MomentMax = 0
-                        For Jsa = 0 To MySoil.Walls(CurrentWallIndex).b.RES.StressCheckV.GetUpperBound(0)
-                            If MySoil.Walls(CurrentWallIndex).b.RES.StressCheckV(Jsa, i) > MomentMax Then MomentMax = MySoil.Walls(CurrentWallIndex).b.RES.StressCheckV(Jsa, i)
+                        For Jsa = 0 To MySoil.Walls(CurrentWallIndex).Settings.RES.StressCheckV.GetUpperBound(0)
+                            If MySoil.Walls(CurrentWallIndex).Settings.RES.StressCheckV(Jsa, i) > MomentMax Then MomentMax = MySoil.Walls(CurrentWallIndex).Settings.RES.StressCheckV(Jsa, i)
                         Next
                         If IsMainWall = True Then BeamDrawing.WallElement_ReturnCriticalValues(ForceMax, MomentMax, 77, i, MySoil.Anchors, CurrentWallIndex, False, True, False, False, True, ME_GV)
                         MomentMax = Math.Round(MomentMax, 2)
                         MySoilArray(nDS, i) = MomentMax
                         nDS += 1
                         MomentMax = 0.0F
-                        If MySoil.Walls(CurrentWallIndex).b.RES.l = True Then
-                            MomentMax = MySoil.Walls(CurrentWallIndex).b.RES.o(i)
+                        If MySoil.Walls(CurrentWallIndex).Settings.RES.l = True Then
+                            MomentMax = MySoil.Walls(CurrentWallIndex).Settings.RES.o(i)
                         End If
                         If IsMainWall = True Then BeamDrawing.WallElement_ReturnCriticalValues(ForceMax, MomentMax, 54, i, MySoil.Anchors, CurrentWallIndex, False, True, False, False, True, ME_GV)
                         MomentMax = Math.Round(MomentMax, 2)
@@ -139,8 +139,8 @@ Partial Module SummaryTableBuilder
                         MySoilArray(nDS, i) = StringMinFS
                         nDS += 1
                         MomentMax = 0.0F
-                        If MySoil.Walls(CurrentWallIndex).b.RES.l = True Then
-                            MomentMax = MySoil.Walls(CurrentWallIndex).b.RES.q(i)
+                        If MySoil.Walls(CurrentWallIndex).Settings.RES.l = True Then
+                            MomentMax = MySoil.Walls(CurrentWallIndex).Settings.RES.q(i)
                         End If
                         If IsMainWall = True Then BeamDrawing.WallElement_ReturnCriticalValues(ForceMax, MomentMax, 263, i, MySoil.Anchors, CurrentWallIndex, False, True, False, False, True, ME_GV)
                         MomentMax = Math.Round(MomentMax, 2)
@@ -303,8 +303,8 @@ Partial Module SummaryTableBuilder
                         LevelXC = Double.MaxValue
                         nDS += 1
                         MySoilArray(nDS, i) = "Nay"
-                        If MySoil.Walls(CurrentWallIndex).S.Item(i).Calculate_BasalFS = True And MySoil.Walls(CurrentWallIndex).S.Item(i).cx = True Then
-                            If Double.IsNaN(MySoil.Walls(CurrentWallIndex).S.Item(i).FS_BasalStability) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(CurrentWallIndex).S.Item(i).FS_BasalStability)
+                        If MySoil.Walls(CurrentWallIndex).Stages.Item(i).Calculate_BasalFS = True And MySoil.Walls(CurrentWallIndex).Stages.Item(i).cx = True Then
+                            If Double.IsNaN(MySoil.Walls(CurrentWallIndex).Stages.Item(i).FS_BasalStability) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(CurrentWallIndex).Stages.Item(i).FS_BasalStability)
                         End If
                         If LevelXC <> Double.MaxValue Then
                             MySoilArray(nDS, i) = Math.Round(LevelXC, 2)
@@ -320,8 +320,8 @@ Partial Module SummaryTableBuilder
                             LevelXC = Double.MaxValue
                             nDS += 1
                             MySoilArray(nDS, i) = "Nay"
-                            If MySoil.Walls(CurrentWallIndex).S.Item(i).Use_FS_PAS = True Then
-                                If Double.IsNaN(MySoil.Walls(CurrentWallIndex).S.Item(i).bq) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(CurrentWallIndex).S.Item(i).bq)
+                            If MySoil.Walls(CurrentWallIndex).Stages.Item(i).Use_FS_PAS = True Then
+                                If Double.IsNaN(MySoil.Walls(CurrentWallIndex).Stages.Item(i).bq) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(CurrentWallIndex).Stages.Item(i).bq)
                             End If
                             If LevelXC <> Double.MaxValue Then
                                 MySoilArray(nDS, i) = Math.Round(LevelXC, 2)
@@ -335,8 +335,8 @@ Partial Module SummaryTableBuilder
                             LevelXC = Double.MaxValue
                             nDS += 1
                             MySoilArray(nDS, i) = "Nay"
-                            If MySoil.Walls(CurrentWallIndex).S.Item(i).Use_FS_ROT = True Then
-                                If Double.IsNaN(MySoil.Walls(CurrentWallIndex).S.Item(i).bn) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(CurrentWallIndex).S.Item(i).bn)
+                            If MySoil.Walls(CurrentWallIndex).Stages.Item(i).Use_FS_ROT = True Then
+                                If Double.IsNaN(MySoil.Walls(CurrentWallIndex).Stages.Item(i).bn) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(CurrentWallIndex).Stages.Item(i).bn)
                             End If
                             If LevelXC <> Double.MaxValue Then
                                 MySoilArray(nDS, i) = Math.Round(LevelXC, 2)
@@ -349,8 +349,8 @@ Partial Module SummaryTableBuilder
                             LevelXC = Double.MaxValue
                             nDS += 1
                             MySoilArray(nDS, i) = "Nay"
-                            If MySoil.Walls(CurrentWallIndex).S.Item(i).Use_FS_Embed = True Then
-                                If Double.IsNaN(MySoil.Walls(CurrentWallIndex).S.Item(i).bt) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(CurrentWallIndex).S.Item(i).bt)
+                            If MySoil.Walls(CurrentWallIndex).Stages.Item(i).Use_FS_Embed = True Then
+                                If Double.IsNaN(MySoil.Walls(CurrentWallIndex).Stages.Item(i).bt) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(CurrentWallIndex).Stages.Item(i).bt)
                             End If
                             If LevelXC <> Double.MaxValue Then
                                 MySoilArray(nDS, i) = Math.Round(LevelXC, 2)
@@ -373,9 +373,9 @@ Partial Module SummaryTableBuilder
                         If CurrentWallIndex = 0 Then
                             LevelXC = MySoil.Walls(0).MyWall.Top - MySoil.Walls(0).MyWall.L
                             USEZcut = False
-                            If MySoil.Walls(0).S.Item(i).SpringIsCalculated = True Then
-                                If MySoil.Walls(0).S.Item(i).Use_Zcut = True Then
-                                    LevelXC = Math.Max(LevelXC, MySoil.Walls(0).S.Item(i).Zcut)
+                            If MySoil.Walls(0).Stages.Item(i).SpringIsCalculated = True Then
+                                If MySoil.Walls(0).Stages.Item(i).Use_Zcut = True Then
+                                    LevelXC = Math.Max(LevelXC, MySoil.Walls(0).Stages.Item(i).Zcut)
                                     USEZcut = True
                                 End If
                             End If
@@ -383,9 +383,9 @@ Partial Module SummaryTableBuilder
                         If CurrentWallIndex = 1 Then
                             LevelXC = MySoil.Walls(1).MyWall.Top - MySoil.Walls(1).MyWall.L
                             USEZcut = False
-                            If MySoil.Walls(0).S.Item(i).SpringIsCalculated = True Then
-                                If MySoil.Walls(0).S.Item(i).Use_Zcut = True Then
-                                    LevelXC = Math.Max(LevelXC, MySoil.Walls(0).S.Item(i).Zcut)
+                            If MySoil.Walls(0).Stages.Item(i).SpringIsCalculated = True Then
+                                If MySoil.Walls(0).Stages.Item(i).Use_Zcut = True Then
+                                    LevelXC = Math.Max(LevelXC, MySoil.Walls(0).Stages.Item(i).Zcut)
                                 End If
                             End If
                         End If
@@ -397,13 +397,13 @@ Partial Module SummaryTableBuilder
                         Try
                             nDS += 1
                             MySoilArray(nDS, i) = "Nay"
-                            If MySoil.Walls(0).S.Item(i).SpringIsCalculated Then
+                            If MySoil.Walls(0).Stages.Item(i).SpringIsCalculated Then
                                 If CurrentWallIndex = 0 Then
-                                    If Double.IsNaN(MySoil.Walls(0).S.Item(i).bu) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(0).S.Item(i).bu)
+                                    If Double.IsNaN(MySoil.Walls(0).Stages.Item(i).bu) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(0).Stages.Item(i).bu)
                                 End If
                                 If CurrentWallIndex = 1 Then
                                     If MySoil.UseRightWall = True Then
-                                        If Double.IsNaN(MySoil.Walls(1).S.Item(i).bu) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(1).S.Item(i).bu)
+                                        If Double.IsNaN(MySoil.Walls(1).Stages.Item(i).bu) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(1).Stages.Item(i).bu)
                                     End If
                                 End If
                             End If
@@ -418,13 +418,13 @@ Partial Module SummaryTableBuilder
                         Try
                             nDS += 1
                             MySoilArray(nDS, i) = "Nay"
-                            If MySoil.Walls(0).S.Item(i).SpringIsCalculated Then
+                            If MySoil.Walls(0).Stages.Item(i).SpringIsCalculated Then
                                 If CurrentWallIndex = 0 Then
-                                    If Double.IsNaN(MySoil.Walls(0).S.Item(i).bz) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(0).S.Item(i).bz)
+                                    If Double.IsNaN(MySoil.Walls(0).Stages.Item(i).bz) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(0).Stages.Item(i).bz)
                                 End If
                                 If CurrentWallIndex = 1 Then
                                     If MySoil.UseRightWall = True Then
-                                        If Double.IsNaN(MySoil.Walls(1).S.Item(i).bz) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(1).S.Item(i).bz)
+                                        If Double.IsNaN(MySoil.Walls(1).Stages.Item(i).bz) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(1).Stages.Item(i).bz)
                                     End If
                                 End If
                             End If
@@ -450,8 +450,8 @@ Partial Module SummaryTableBuilder
                     LevelXC = Double.MaxValue
                     nDS += 1
                     MySoilArray(nDS, i) = "Nay"
-                    If MySoil.Walls(CurrentWallIndex).S.Item(i).cn = True Then
-                        If Double.IsNaN(MySoil.Walls(CurrentWallIndex).S.Item(i).cl) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(0).S.Item(i).cl)
+                    If MySoil.Walls(CurrentWallIndex).Stages.Item(i).cn = True Then
+                        If Double.IsNaN(MySoil.Walls(CurrentWallIndex).Stages.Item(i).cl) = False Then LevelXC = Math.Min(LevelXC, MySoil.Walls(0).Stages.Item(i).cl)
                     End If
                     If LevelXC <> Double.MaxValue Then
                         MySoilArray(nDS, i) = Math.Round(LevelXC, 2)
@@ -461,8 +461,8 @@ Partial Module SummaryTableBuilder
                 End Try
                 Try
                     nDS += 1
-                    If MySoil.Walls(0).S.Item(i).fl > 0.0F Then
-                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(0).S.Item(i).fl, 2)
+                    If MySoil.Walls(0).Stages.Item(i).fl > 0.0F Then
+                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(0).Stages.Item(i).fl, 2)
                     Else
                         MySoilArray(nDS, i) = "Nay"
                     End If
@@ -471,8 +471,8 @@ Partial Module SummaryTableBuilder
                 End Try
                 Try
                     nDS += 1
-                    If MySoil.Walls(0).S.Item(i).co = True Then
-                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(0).S.Item(i).cs.onl, 2)
+                    If MySoil.Walls(0).Stages.Item(i).co = True Then
+                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(0).Stages.Item(i).cs.onl, 2)
                     Else
                         MySoilArray(nDS, i) = "Not Calculated"
                     End If
@@ -481,8 +481,8 @@ Partial Module SummaryTableBuilder
                 End Try
                 Try
                     nDS += 1
-                    If MySoil.Walls(0).S.Item(i).jh = True Then
-                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(0).S.Item(i).je.nru, 0)
+                    If MySoil.Walls(0).Stages.Item(i).jh = True Then
+                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(0).Stages.Item(i).je.nru, 0)
                     Else
                         MySoilArray(nDS, i) = "Not Calculated"
                     End If
@@ -492,19 +492,19 @@ Partial Module SummaryTableBuilder
                 If MySoil.ShapeType = 3 And MySoil.UseSprings = True Then
                     nDS += 1
                     MySoilArray(nDS, i) = "Not Calculated"
-                    If MySoil.Walls(0).S.Item(i).SpringIsCalculated = True Then
-                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(0).S.Item(i).fs, 2)
+                    If MySoil.Walls(0).Stages.Item(i).SpringIsCalculated = True Then
+                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(0).Stages.Item(i).fs, 2)
                     End If
-                    If Math.Abs(MySoil.Walls(CurrentWallIndex).b.RES.u(i)) > Math.Abs(MySoil.Walls(CurrentWallIndex).b.RES.v(i)) Then
+                    If Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.u(i)) > Math.Abs(MySoil.Walls(CurrentWallIndex).Settings.RES.v(i)) Then
                         nDS += 1
-                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(CurrentWallIndex).b.RES.u(i), ME_GV.GeneralInfo.ai)
+                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(CurrentWallIndex).Settings.RES.u(i), ME_GV.GeneralInfo.ai)
                         nDS += 1
-                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(CurrentWallIndex).b.RES.w(i), ME_GV.GeneralInfo.ai + 3)
+                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(CurrentWallIndex).Settings.RES.w(i), ME_GV.GeneralInfo.ai + 3)
                     Else
                         nDS += 1
-                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(CurrentWallIndex).b.RES.v(i), ME_GV.GeneralInfo.ai)
+                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(CurrentWallIndex).Settings.RES.v(i), ME_GV.GeneralInfo.ai)
                         nDS += 1
-                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(CurrentWallIndex).b.RES.z(i), ME_GV.GeneralInfo.ai + 3)
+                        MySoilArray(nDS, i) = Math.Round(MySoil.Walls(CurrentWallIndex).Settings.RES.z(i), ME_GV.GeneralInfo.ai + 3)
                     End If
                 Else
                     nDS += 1

@@ -100,7 +100,7 @@ Partial Module SummaryTableBuilder
 
         Dim Result As Double = Calculate_SZ3D_AtPoint(
      iFoot, DB.FoundationElements, DB.Footings, MyDesign.LineLoads, MyDesign.Surcharges,
-  ProblemX, ProblemY, ProblemXYZ, ProblemZ, MyDesign.Walls(Iw).S(iFoot), MyDesign.Walls(Iw).MyWall, MyDesign,
+  ProblemX, ProblemY, ProblemXYZ, ProblemZ, MyDesign.Walls(Iw).Stages(iFoot), MyDesign.Walls(Iw).MyWall, MyDesign,
      Team, APP_SOE_3D, ErrFlag, DB, angle, False, 1.0)
 
 
@@ -154,7 +154,7 @@ Partial Module SummaryTableBuilder
 
         Dim Result As Double = Calculate_SX3D_AtPoint(iFoot,
   DB.FoundationElements, DB.Footings, MyDesign.LineLoads, MyDesign.Surcharges,
-     ProblemX, ProblemY, ProblemXYZ, ProblemZ, MyDesign.Walls(Iw).S(iFoot), MyDesign.Walls(Iw).MyWall,
+     ProblemX, ProblemY, ProblemXYZ, ProblemZ, MyDesign.Walls(Iw).Stages(iFoot), MyDesign.Walls(Iw).MyWall,
      MyDesign, iDirection, Omega_SX3D_, FScen, Go, Ks, AppV, Vw, ErrFlag, AppPP_SX3D_, DB,
      iDirection)
 

@@ -297,12 +297,12 @@ Partial Module SummaryTableBuilder
                 EqString2 = TextDecoder.Decode("", 63298)
 
 
-                If SupDimInfo.Walls(theStageIndex).S(theSheetIndex).FreeEarth = True Then
-                    If SupDimInfo.Walls(theStageIndex).S(theSheetIndex).LateralForce.Enabled Then
-                        LatText = TextDecoder.Decode("", 61965) & Math.Round(SupDimInfo.Walls(theStageIndex).S(theSheetIndex).LateralForce.Value, 1) & TextDecoder.Decode("", 60023)
+                If SupDimInfo.Walls(theStageIndex).Stages(theSheetIndex).FreeEarth = True Then
+                    If SupDimInfo.Walls(theStageIndex).Stages(theSheetIndex).LateralForce.Enabled Then
+                        LatText = TextDecoder.Decode("", 61965) & Math.Round(SupDimInfo.Walls(theStageIndex).Stages(theSheetIndex).LateralForce.Value, 1) & TextDecoder.Decode("", 60023)
                     End If
                     Dim Ending As String = ""
-                    If SupDimInfo.Walls(theStageIndex).S(theSheetIndex).ShowEnding Then Ending = TextDecoder.Decode("", 63487)
+                    If SupDimInfo.Walls(theStageIndex).Stages(theSheetIndex).ShowEnding Then Ending = TextDecoder.Decode("", 63487)
                     EqString2 = EqString2 & TextDecoder.Decode("", 63110) & LatText & Ending & TextDecoder.Decode("", 62649)
                 Else
                     'return free aadded to equation2
@@ -313,9 +313,9 @@ Partial Module SummaryTableBuilder
                 If ActiveSupportIndex > 0 Then
                     EqString2 = TextDecoder.Decode("", 61237)
 
-                    If SupDimInfo.Walls(theStageIndex).S(theSheetIndex).Multi_DistributeF = False Then
+                    If SupDimInfo.Walls(theStageIndex).Stages(theSheetIndex).Multi_DistributeF = False Then
 
-                        Select Case SupDimInfo.Walls(theStageIndex).S(theSheetIndex).DistributionMode
+                        Select Case SupDimInfo.Walls(theStageIndex).Stages(theSheetIndex).DistributionMode
 
                             Case 0
                                 EqString2 = EqString2 & TextDecoder.Decode("", 62299)
@@ -330,7 +330,7 @@ Partial Module SummaryTableBuilder
                         End Select
                     Else
 
-                        Select Case SupDimInfo.Walls(theStageIndex).S(theSheetIndex).DistributionMode
+                        Select Case SupDimInfo.Walls(theStageIndex).Stages(theSheetIndex).DistributionMode
 
                             Case 0
                                 EqString2 = EqString2 & TextDecoder.Decode("", 59911)
@@ -352,8 +352,8 @@ Partial Module SummaryTableBuilder
                 End If
 
 
-                If SupDimInfo.Walls(theStageIndex).S(theSheetIndex).LateralForce.Enabled And ActiveSupportIndex = 0 Then
-                    LatText = TextDecoder.Decode("", 60753) & Math.Round(SupDimInfo.Walls(theStageIndex).S(theSheetIndex).LateralForce.Value, 1) & TextDecoder.Decode("", 60023)
+                If SupDimInfo.Walls(theStageIndex).Stages(theSheetIndex).LateralForce.Enabled And ActiveSupportIndex = 0 Then
+                    LatText = TextDecoder.Decode("", 60753) & Math.Round(SupDimInfo.Walls(theStageIndex).Stages(theSheetIndex).LateralForce.Value, 1) & TextDecoder.Decode("", 60023)
                 End If
 
                 EqString2 = EqString2 & LatText & TextDecoder.Decode("", 62649)
@@ -378,9 +378,9 @@ Partial Module SummaryTableBuilder
         oAtRestD = False
 
 
-        If SupDimInfo.Walls(theStageIndex).S(theSheetIndex).UseWallFRP Or SupDimInfo.Walls(theStageIndex).S(theSheetIndex).UseWallFRA Then
+        If SupDimInfo.Walls(theStageIndex).Stages(theSheetIndex).UseWallFRP Or SupDimInfo.Walls(theStageIndex).Stages(theSheetIndex).UseWallFRA Then
             IsDynamic = True
-            If SupDimInfo.Walls(theStageIndex).S(theSheetIndex).UseWallFRA = True Then
+            If SupDimInfo.Walls(theStageIndex).Stages(theSheetIndex).UseWallFRA = True Then
                 oAtRestD = True
             End If
 

@@ -60,12 +60,12 @@ Partial Module SummaryTableBuilder
         Dim DetCriticaljjV() As Integer, DetCriticalIV() As Integer, DetCriticalSV() As Integer, DetCriticalIIV() As Integer, DetCriticalIIII() As Integer
         Dim DetCriticalMx() As Double, DetCriticalPx() As Double, DetCriticalNodeX() As Integer, DetCriticalStageX() As Integer
         'This subroutine only finds critical moment, shear, and axial loads or stresses for a Sheet pile wall
-        RedesignHelpers.Redesign_Wall_DetCriticalFull(vI(DetCriticalI2).Walls(DetCriticalS2).b, vI(DetCriticalI2), DetCriticalMn, DetCriticalMp, DetCriticalPn, DetCriticalPp, DetCriticaljjV, DetCriticalIV, DetCriticalSV, DetCriticalIIV, DetCriticalIIII, DetCriticalS2, vI(DetCriticalI2).GetWallSection(DetCriticalS2, ExgenInfo), ExgenInfo.GeneralInfo)
+        RedesignHelpers.Redesign_Wall_DetCriticalFull(vI(DetCriticalI2).Walls(DetCriticalS2).Settings, vI(DetCriticalI2), DetCriticalMn, DetCriticalMp, DetCriticalPn, DetCriticalPp, DetCriticaljjV, DetCriticalIV, DetCriticalSV, DetCriticalIIV, DetCriticalIIII, DetCriticalS2, vI(DetCriticalI2).GetWallSection(DetCriticalS2, ExgenInfo), ExgenInfo.GeneralInfo)
         Dim MultCodeIndex As Integer
-        If vI(DetCriticalI2).Walls(0).S(0).UseMultipleCodes = True Then
-            For k As Integer = 0 To vI(DetCriticalI2).Walls(0).S(0).MultCode.Count - 1
-                If vI(DetCriticalI2).Walls(0).S(0).Mult_CodesIsIncluded(k) = True Then
-                    MultCodeIndex = vI(DetCriticalI2).Walls(0).S(0).MultCode(k).nqv
+        If vI(DetCriticalI2).Walls(0).Stages(0).UseMultipleCodes = True Then
+            For k As Integer = 0 To vI(DetCriticalI2).Walls(0).Stages(0).MultCode.Count - 1
+                If vI(DetCriticalI2).Walls(0).Stages(0).Mult_CodesIsIncluded(k) = True Then
+                    MultCodeIndex = vI(DetCriticalI2).Walls(0).Stages(0).MultCode(k).nqv
                     Exit For
                 End If
             Next
@@ -83,16 +83,16 @@ Partial Module SummaryTableBuilder
                 DetCriticalP(0) = New BeamLoadFunctions.BeamLoad
                 DetCriticalP(1) = New BeamLoadFunctions.BeamLoad
                 If vI(DetCriticalI2).Walls(DetCriticalS2).MyWall.UseRT_Wall = True Then
-                    WallStressCalculator.OptimizeReinforcementBasedOnPoint(vI(DetCriticalI2).Walls(DetCriticalS2).b, vI(DetCriticalI2), vI(DetCriticalI2).Walls(i).nvl, Nothing, DetCriticaljjV(0), DetCriticalSV(0), DetCriticalIV(0), DetCriticalIIV(0), vI(DetCriticalI2).AnalysisSettings, ExgenInfo, ExgenInfo.cb(vI(j).Walls(i).MyWall.MyRT_WallIndex))
+                    WallStressCalculator.OptimizeReinforcementBasedOnPoint(vI(DetCriticalI2).Walls(DetCriticalS2).Settings, vI(DetCriticalI2), vI(DetCriticalI2).Walls(i).nvl, Nothing, DetCriticaljjV(0), DetCriticalSV(0), DetCriticalIV(0), DetCriticalIIV(0), vI(DetCriticalI2).AnalysisSettings, ExgenInfo, ExgenInfo.cb(vI(j).Walls(i).MyWall.MyRT_WallIndex))
                 Else
-                    RedesignHelpers.Redesign_Wall_DetCriticalFull(vI(DetCriticalI2).Walls(DetCriticalS2).b, vI(DetCriticalI2), DetCriticalMx, DetCriticalMp, DetCriticalPx, DetCriticalPp, DetCriticaljjV, DetCriticalNodeX, DetCriticalSV, DetCriticalStageX, DetCriticalIIII, DetCriticalS2, vI(DetCriticalI2).GetWallSection(DetCriticalS2, ExgenInfo), ExgenInfo.GeneralInfo)
+                    RedesignHelpers.Redesign_Wall_DetCriticalFull(vI(DetCriticalI2).Walls(DetCriticalS2).Settings, vI(DetCriticalI2), DetCriticalMx, DetCriticalMp, DetCriticalPx, DetCriticalPp, DetCriticaljjV, DetCriticalNodeX, DetCriticalSV, DetCriticalStageX, DetCriticalIIII, DetCriticalS2, vI(DetCriticalI2).GetWallSection(DetCriticalS2, ExgenInfo), ExgenInfo.GeneralInfo)
                 End If
                 If vI(DetCriticalI).Walls(DetCriticalS).MyWall.UseRT_Wall = True Then
                     If DetCriticalI <> DetCriticalI2 Then
-                        WallStressCalculator.OptimizeReinforcementBasedOnPoint(vI(DetCriticalI).Walls(DetCriticalS2).b, vI(DetCriticalI), vI(DetCriticalI).Walls(i).nvl, Nothing, DetCriticaljjV(0), DetCriticalSV(0), DetCriticalIV(0), DetCriticalIIV(0), vI(DetCriticalI).AnalysisSettings, ExgenInfo, ExgenInfo.cb(vI(j).Walls(i).MyWall.MyRT_WallIndex))
+                        WallStressCalculator.OptimizeReinforcementBasedOnPoint(vI(DetCriticalI).Walls(DetCriticalS2).Settings, vI(DetCriticalI), vI(DetCriticalI).Walls(i).nvl, Nothing, DetCriticaljjV(0), DetCriticalSV(0), DetCriticalIV(0), DetCriticalIIV(0), vI(DetCriticalI).AnalysisSettings, ExgenInfo, ExgenInfo.cb(vI(j).Walls(i).MyWall.MyRT_WallIndex))
                     End If
                 Else
-                    RedesignHelpers.Redesign_Wall_DetCriticalFull(vI(DetCriticalI).Walls(DetCriticalS).b, vI(DetCriticalI), DetCriticalMn, DetCriticalMx, DetCriticalPn, DetCriticalPx, DetCriticalNodeX, DetCriticalIV, DetCriticalStageX, DetCriticalIIV, DetCriticalIIII, DetCriticalS, vI(DetCriticalI).GetWallSection(DetCriticalS, ExgenInfo), ExgenInfo.GeneralInfo)
+                    RedesignHelpers.Redesign_Wall_DetCriticalFull(vI(DetCriticalI).Walls(DetCriticalS).Settings, vI(DetCriticalI), DetCriticalMn, DetCriticalMx, DetCriticalPn, DetCriticalPx, DetCriticalNodeX, DetCriticalIV, DetCriticalStageX, DetCriticalIIV, DetCriticalIIII, DetCriticalS, vI(DetCriticalI).GetWallSection(DetCriticalS, ExgenInfo), ExgenInfo.GeneralInfo)
                 End If
 
                 If vI(j).Walls(i).MyWall.UseRT_Wall = True Then
@@ -128,7 +128,7 @@ Partial Module SummaryTableBuilder
                     'TENSION WALL
                     'Option 1
                     FS2 = 1
-                    If vI(DetCriticalI).Walls(0).S(DetCriticalIIV(0)).UseWallFS = True Then FS2 = vI(DetCriticalI2).Walls(0).S(DetCriticalIIV(0)).FS_STR_Wall
+                    If vI(DetCriticalI).Walls(0).Stages(DetCriticalIIV(0)).UseWallFS = True Then FS2 = vI(DetCriticalI2).Walls(0).Stages(DetCriticalIIV(0)).FS_STR_Wall
                     Call vI(DetCriticalI).Return_TempUserCode(DetCriticalIIV(0), MultCodeIndex, wr2)
                     If wr2.Cases(0).UseWallFS = True Then FS2 = wr2.Cases(0).F_Wall
                     Fs(0) = FS2
@@ -145,7 +145,7 @@ Partial Module SummaryTableBuilder
                     'COMPRESSION WALL
                     'Option 1
                     FS2 = 1
-                    If vI(DetCriticalI2).Walls(0).S(DetCriticalSV(0)).UseWallFS = True Then FS2 = vI(DetCriticalI2).Walls(0).S(DetCriticalSV(0)).FS_STR_Wall
+                    If vI(DetCriticalI2).Walls(0).Stages(DetCriticalSV(0)).UseWallFS = True Then FS2 = vI(DetCriticalI2).Walls(0).Stages(DetCriticalSV(0)).FS_STR_Wall
                     Call vI(DetCriticalI2).Return_TempUserCode(DetCriticalIIV(0), MultCodeIndex, wr2)
                     If wr2.Cases(0).UseWallFS = True Then FS2 = wr2.Cases(0).F_Wall
                     Fs(1) = FS2
@@ -194,7 +194,7 @@ Partial Module SummaryTableBuilder
                                   DetCriticalFsP, DetCriticalIP, DetCriticalSP, ItIsLaggedWall2)
             Dim UnbracedLengthP As Double, UnbracedLengthN As Double
             If DoNotReDesign_Center = False Then
-                Call RedesignHelpers.Redesign_Wall_DetCriticalFull(vI(DetCriticalIP).Walls(DetCriticalSP).b, vI(DetCriticalIP), DetCriticalMn, DetCriticalMp, DetCriticalPn, DetCriticalPp, DetCriticaljjV, DetCriticalIV, DetCriticalSV, DetCriticalIIV, DetCriticalIIII, DetCriticalSP, vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo), ExgenInfo.GeneralInfo)
+                Call RedesignHelpers.Redesign_Wall_DetCriticalFull(vI(DetCriticalIP).Walls(DetCriticalSP).Settings, vI(DetCriticalIP), DetCriticalMn, DetCriticalMp, DetCriticalPn, DetCriticalPp, DetCriticaljjV, DetCriticalIV, DetCriticalSV, DetCriticalIIV, DetCriticalIIII, DetCriticalSP, vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo), ExgenInfo.GeneralInfo)
                 Call DetermineUnbracedLengthsAtWallElevation(vI(DetCriticalIP), DetCriticalSP, DetCriticalSV(0), DetCriticalIIV(0), DetCriticaljjV(0), DetCriticalIV(0), UnbracedLengthP, UnbracedLengthN, ExgenInfo)
             End If
             Dim WForce As New BeamLoadFunctions.BeamLoad
@@ -210,8 +210,8 @@ Partial Module SummaryTableBuilder
             Dim Fn As Boolean
             Dim UseSecondCritical As Boolean
             Dim li As Integer = vI(DetCriticalIP).MyWallIndex(DetCriticalSP)
-            Dim StressCheckP As Double = vI(DetCriticalIP).Walls(DetCriticalSP).b.RES.StressCheck(DetCriticaljjV(0), DetCriticalSV(0))
-            Dim StressCheckN As Double = vI(DetCriticalIP).Walls(DetCriticalSP).b.RES.StressCheck(DetCriticalIV(0), DetCriticalIIV(0))
+            Dim StressCheckP As Double = vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.StressCheck(DetCriticaljjV(0), DetCriticalSV(0))
+            Dim StressCheckN As Double = vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.StressCheck(DetCriticalIV(0), DetCriticalIIV(0))
             Dim IsService As Boolean = SteelCodes.CodeRecords(vI(DetCriticalIP).SteelCodeIndex).IsService
             If ExgenInfo.Walls(li).WallType = enumWallType.TimberSheetPile Then
                 IsService = TimberDesignModule.TimberDesignCodes(vI(DetCriticalIP).ConcCodeUlt).IsService
@@ -219,27 +219,27 @@ Partial Module SummaryTableBuilder
             If StressCheckP > StressCheckN Then
                 FS2 = 1
                 If IsService = False Then
-                    If vI(DetCriticalIP).Walls(0).S(DetCriticalSV(0)).UseWallFS = True Then FS2 = vI(DetCriticalIP).Walls(0).S(DetCriticalSV(0)).FS_STR_Wall
+                    If vI(DetCriticalIP).Walls(0).Stages(DetCriticalSV(0)).UseWallFS = True Then FS2 = vI(DetCriticalIP).Walls(0).Stages(DetCriticalSV(0)).FS_STR_Wall
                     Call vI(DetCriticalIP).Return_TempUserCode(DetCriticalIIV(0), MultCodeIndex, wr2)
                     If wr2.Cases(0).UseWallFS = True Then FS2 = wr2.Cases(0).F_Wall
                 End If
                 If IsService = False Then
-                    If vI(DetCriticalIP).Walls(0).S(DetCriticalSV(0)).UseWallFS = True Then FS2 = vI(DetCriticalIP).Walls(0).S(DetCriticalSV(0)).FS_STR_Wall
+                    If vI(DetCriticalIP).Walls(0).Stages(DetCriticalSV(0)).UseWallFS = True Then FS2 = vI(DetCriticalIP).Walls(0).Stages(DetCriticalSV(0)).FS_STR_Wall
                     Call vI(DetCriticalIP).Return_TempUserCode(DetCriticalIIV(0), MultCodeIndex, wr2)
                     If wr2.Cases(0).UseWallFS = True Then FS2 = wr2.Cases(0).F_Wall
                 End If
-                WForce.MomentX = DetCriticalMp(0) * FS2 : WForce.MomentY = 0 : WForce.AxialForce = DetCriticalPp(0) : WForce.ShearX = Math.Max(Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).b.RES.VI(DetCriticaljjV(0), DetCriticalSV(0))), Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).b.RES.VJ(DetCriticaljjV(0), DetCriticalSV(0))))
+                WForce.MomentX = DetCriticalMp(0) * FS2 : WForce.MomentY = 0 : WForce.AxialForce = DetCriticalPp(0) : WForce.ShearX = Math.Max(Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.VI(DetCriticaljjV(0), DetCriticalSV(0))), Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.VJ(DetCriticaljjV(0), DetCriticalSV(0))))
                 If UnbracedLengthP = 0 Then UnbracedLengthP = 1
                 Lbidge.Lb = UnbracedLengthP : Lbidge.Lx = UnbracedLengthP : Lbidge.Ly = UnbracedLengthP : Lbidge.Ltotal = UnbracedLengthP
             Else
                 FS2 = 1
                 UseSecondCritical = True
                 If IsService = False Then
-                    If vI(DetCriticalIP).Walls(0).S(DetCriticalIIV(0)).UseWallFS = True Then FS2 = vI(DetCriticalIP).Walls(0).S(DetCriticalIIV(0)).FS_STR_Wall
+                    If vI(DetCriticalIP).Walls(0).Stages(DetCriticalIIV(0)).UseWallFS = True Then FS2 = vI(DetCriticalIP).Walls(0).Stages(DetCriticalIIV(0)).FS_STR_Wall
                     Call vI(DetCriticalIP).Return_TempUserCode(DetCriticalIIV(0), MultCodeIndex, wr2)
                     If wr2.Cases(0).UseWallFS = True Then FS2 = wr2.Cases(0).F_Wall
                 End If
-                WForce.MomentX = DetCriticalMn(0) * FS2 : WForce.MomentY = 0 : WForce.AxialForce = DetCriticalPn(0) : WForce.ShearX = Math.Max(Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).b.RES.VI(DetCriticalIV(0), DetCriticalIIV(0))), Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).b.RES.VJ(DetCriticalIV(0), DetCriticalIIV(0))))
+                WForce.MomentX = DetCriticalMn(0) * FS2 : WForce.MomentY = 0 : WForce.AxialForce = DetCriticalPn(0) : WForce.ShearX = Math.Max(Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.VI(DetCriticalIV(0), DetCriticalIIV(0))), Math.Abs(vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.VJ(DetCriticalIV(0), DetCriticalIIV(0))))
                 If UnbracedLengthN = 0 Then UnbracedLengthN = 1
                 Lbidge.Lb = UnbracedLengthN : Lbidge.Lx = UnbracedLengthN : Lbidge.Ly = UnbracedLengthN : Lbidge.Ltotal = UnbracedLengthN
             End If
@@ -265,13 +265,13 @@ Partial Module SummaryTableBuilder
                     Dim Fil As Double
                     Dim bl As Double
                     If UseSecondCritical = False Then
-                        If vI(DetCriticalIP).Walls(DetCriticalSP).S(DetCriticalSV(0)).ShearSettings.ExamineCorrosion = True Then
+                        If vI(DetCriticalIP).Walls(DetCriticalSP).Stages(DetCriticalSV(0)).ShearSettings.ExamineCorrosion = True Then
                             Dim b As New SteelBeamXml.SteelBeamSection
-                            Fil = vI(DetCriticalIP).Walls(0).S(DetCriticalSV(0)).ShearSettings.AdjustSheetBeamProperties(b, vI(DetCriticalIP).Walls(DetCriticalSP).b.RES.EL(DetCriticaljjV(0)), vI(DetCriticalIP).Walls(DetCriticalSP).S(DetCriticalSV(0)), DetCriticalSV(0), vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo).Sheet, bl, vI(DetCriticalIP).Walls(DetCriticalSP).MyWall.X, ExtraWallInfo, vI(DetCriticalIP).ProjectInfo)
+                            Fil = vI(DetCriticalIP).Walls(0).Stages(DetCriticalSV(0)).ShearSettings.AdjustSheetBeamProperties(b, vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.EL(DetCriticaljjV(0)), vI(DetCriticalIP).Walls(DetCriticalSP).Stages(DetCriticalSV(0)), DetCriticalSV(0), vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo).Sheet, bl, vI(DetCriticalIP).Walls(DetCriticalSP).MyWall.X, ExtraWallInfo, vI(DetCriticalIP).ProjectInfo)
                         End If
-                    ElseIf vI(DetCriticalIP).Walls(DetCriticalSP).S(DetCriticalIIV(0)).ShearSettings.ExamineCorrosion = True Then
+                    ElseIf vI(DetCriticalIP).Walls(DetCriticalSP).Stages(DetCriticalIIV(0)).ShearSettings.ExamineCorrosion = True Then
                         Dim b As New SteelBeamXml.SteelBeamSection
-                        Fil = vI(DetCriticalIP).Walls(DetCriticalSP).S(DetCriticalSV(0)).ShearSettings.AdjustSheetBeamProperties(b, vI(DetCriticalIP).Walls(DetCriticalSP).b.RES.EL(DetCriticalIV(0)), vI(DetCriticalIP).Walls(DetCriticalSP).S(DetCriticalIIV(0)), DetCriticalIIV(0), vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo).Sheet, bl, vI(DetCriticalIP).Walls(DetCriticalSP).MyWall.X, ExtraWallInfo, vI(DetCriticalIP).ProjectInfo)
+                        Fil = vI(DetCriticalIP).Walls(DetCriticalSP).Stages(DetCriticalSV(0)).ShearSettings.AdjustSheetBeamProperties(b, vI(DetCriticalIP).Walls(DetCriticalSP).Settings.RES.EL(DetCriticalIV(0)), vI(DetCriticalIP).Walls(DetCriticalSP).Stages(DetCriticalIIV(0)), DetCriticalIIV(0), vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo).Sheet, bl, vI(DetCriticalIP).Walls(DetCriticalSP).MyWall.X, ExtraWallInfo, vI(DetCriticalIP).ProjectInfo)
                     End If
                     If PileOptimizer.OptimizationSettings.SheetPileSections.Count = 0 Then
                         Fn = myOptimizer.Optimize_Steel_SheetPile(SheetP, WForce, Lbidge, sMessage, SteelCodes.CodeRecords(vI(DetCriticalIP).SteelCodeIndex), Forcingall_bar_sizes_equal_boolean_, ManS, vI(DetCriticalIP).ProjectInfo.UnitSystem, vI(DetCriticalIP).ProjectInfo, WallMatNum, 1, SteelUFactor, SSheetName, bl, vI(DetCriticalIP).Walls(DetCriticalSP).MyWall.S(), ExgenInfo, UseMultiThreadOptimize, numOfThreads)
@@ -297,7 +297,7 @@ Partial Module SummaryTableBuilder
                     MainOutput &= MessageStr
                 Case enumWallType.Gravity
                 Case enumWallType.TimberSheetPile
-                    Fn = WallDesign.Redesign_Wall_TimberSheetPile(vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo), DetCriticalSV(0), DetCriticaljjV(0), DetCriticalIIV(0), DetCriticalIV(0), Lbidge.Lx, Lbidge.Lx, vI(DetCriticalIP).ConcCodeUlt, vI(DetCriticalIP).AnalysisSettings, vI(DetCriticalIP).ProjectInfo.UnitSystem, vI(DetCriticalIP), DetCriticalSP, vI(DetCriticalIP).Walls(DetCriticalSP).b, False, ExgenInfo)
+                    Fn = WallDesign.Redesign_Wall_TimberSheetPile(vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo), DetCriticalSV(0), DetCriticaljjV(0), DetCriticalIIV(0), DetCriticalIV(0), Lbidge.Lx, Lbidge.Lx, vI(DetCriticalIP).ConcCodeUlt, vI(DetCriticalIP).AnalysisSettings, vI(DetCriticalIP).ProjectInfo.UnitSystem, vI(DetCriticalIP), DetCriticalSP, vI(DetCriticalIP).Walls(DetCriticalSP).Settings, False, ExgenInfo)
 
                     If Fn = True Then
                         sWall = RETURN_WallStringSTR(vI(DetCriticalIP).GetWallSection(DetCriticalSP, ExgenInfo), p(12), vI(DetCriticalIP).ProjectInfo.UnitSystem, vI(DetCriticalIP).ProjectInfo, vI(DetCriticalIP), DetCriticalSP, False, ExgenInfo)

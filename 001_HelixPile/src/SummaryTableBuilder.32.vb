@@ -48,14 +48,14 @@ Partial Module SummaryTableBuilder
 
         Dim MuPlus(), MuMinus(), PuPlus(), PuMinus() As Double
         Dim ElevMinus(), ElevPlus(), CaseMinus(), CasePlus(), SeismicIndex() As Integer
-        Redesign_Wall_DetCriticalFull(Project.Walls(CriticalSectionModded).b, Project, MuPlus, MuMinus, PuPlus, PuMinus,
+        Redesign_Wall_DetCriticalFull(Project.Walls(CriticalSectionModded).Settings, Project, MuPlus, MuMinus, PuPlus, PuMinus,
                                       ElevMinus, ElevPlus, CaseMinus, CasePlus, SeismicIndex, CriticalSectionModded,
                                       CType(Project.GetWallSection(CriticalSectionModded, GF), Wall), GF.GeneralInfo)
 
-        If Project.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).UseMultipleCodes Then
-            For I = BinaryResources.GetInt(1) To Project.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).MultCode.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                If Project.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).Mult_CodesIsIncluded(I) Then
-                    j = Project.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).MultCode(I).nqv
+        If Project.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UseMultipleCodes Then
+            For I = BinaryResources.GetInt(1) To Project.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
+                If Project.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).Mult_CodesIsIncluded(I) Then
+                    j = Project.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).MultCode(I).nqv
                     Exit For
                 End If
             Next
@@ -69,10 +69,10 @@ Partial Module SummaryTableBuilder
             Dim DummyMoments(), DummyLoads() As Double
             Dim DummyElevations(), DummyCases() As Integer
             '
-            Redesign_Wall_DetCriticalFull(Project.Walls(CriticalSectionModded).b, Project, DummyMoments, MuMinus, DummyLoads, PuMinus,
+            Redesign_Wall_DetCriticalFull(Project.Walls(CriticalSectionModded).Settings, Project, DummyMoments, MuMinus, DummyLoads, PuMinus,
                                           ElevMinus, DummyElevations, CaseMinus, DummyCases, SeismicIndex, CriticalSectionModded,
                                           CType(Project.GetWallSection(CriticalSectionModded, GF), Wall), GF.GeneralInfo)
-            Redesign_Wall_DetCriticalFull(Project.Walls(CriticalSectionUnmodded).b, Project, MuPlus, DummyMoments, PuPlus, DummyLoads,
+            Redesign_Wall_DetCriticalFull(Project.Walls(CriticalSectionUnmodded).Settings, Project, MuPlus, DummyMoments, PuPlus, DummyLoads,
                                           DummyElevations, ElevPlus, DummyCases, CasePlus, SeismicIndex, CriticalSectionUnmodded,
                                           CType(Project.GetWallSection(CriticalSectionUnmodded, GF), Wall), GF.GeneralInfo)
 
@@ -100,8 +100,8 @@ Partial Module SummaryTableBuilder
                 BgForces(I).ShearY = BinaryResources.GetDouble(8)
                 FS_STR_Wall = BinaryResources.GetDouble(9)
                 '
-                If Project.Walls(BinaryResources.GetInt(1)).S(CasePlus(BinaryResources.GetInt(1))).UseWallFS Then
-                    FS_STR_Wall = Project.Walls(BinaryResources.GetInt(1)).S(CasePlus(BinaryResources.GetInt(1))).FS_STR_Wall
+                If Project.Walls(BinaryResources.GetInt(1)).Stages(CasePlus(BinaryResources.GetInt(1))).UseWallFS Then
+                    FS_STR_Wall = Project.Walls(BinaryResources.GetInt(1)).Stages(CasePlus(BinaryResources.GetInt(1))).FS_STR_Wall
                 End If
                 Project.Return_TempUserCode(CasePlus(BinaryResources.GetInt(1)), j, TempCodes)
                 If TempCodes.Cases(BinaryResources.GetInt(1)).UseWallFS Then
@@ -118,8 +118,8 @@ Partial Module SummaryTableBuilder
                 BgForces(I).ShearX = BinaryResources.GetDouble(8)
                 BgForces(I).ShearY = BinaryResources.GetDouble(8)
                 FS_STR_Wall = BinaryResources.GetDouble(9)
-                If Project.Walls(BinaryResources.GetInt(1)).S(CaseMinus(BinaryResources.GetInt(1))).UseWallFS Then
-                    FS_STR_Wall = Project.Walls(BinaryResources.GetInt(1)).S(CaseMinus(BinaryResources.GetInt(1))).FS_STR_Wall
+                If Project.Walls(BinaryResources.GetInt(1)).Stages(CaseMinus(BinaryResources.GetInt(1))).UseWallFS Then
+                    FS_STR_Wall = Project.Walls(BinaryResources.GetInt(1)).Stages(CaseMinus(BinaryResources.GetInt(1))).FS_STR_Wall
                 End If
                 Project.Return_TempUserCode(CasePlus(BinaryResources.GetInt(1)), j, TempCodes)
                 If TempCodes.Cases(BinaryResources.GetInt(1)).UseWallFS Then
@@ -172,7 +172,7 @@ Partial Module SummaryTableBuilder
             If UseCriticalReaction = False Then
                 CopyWallSection(CType(Project.GetWallSection(CriticalSteelSection, GF), Wall), OptimalWall,
                                 BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
-                Redesign_Wall_DetCriticalFull(Project.Walls(CriticalSteelSection).b, Project, MuPlus, MuMinus, PuPlus, PuMinus,
+                Redesign_Wall_DetCriticalFull(Project.Walls(CriticalSteelSection).Settings, Project, MuPlus, MuMinus, PuPlus, PuMinus,
                                               ElevMinus, ElevPlus, CaseMinus, CasePlus, SeismicIndex, CriticalSteelSection,
                                               OptimalWall, GF.GeneralInfo)
                 DetermineUnbracedLengthsAtWallElevation(Project, CriticalSteelSection,
@@ -201,8 +201,8 @@ Partial Module SummaryTableBuilder
 
             K = Project.MyWallIndex(CriticalSteelSection)
             I = WallNo
-            Dim StressCheck1 As Double = Project.Walls(CriticalSteelSection).b.RES.StressCheck(ElevMinus(BinaryResources.GetInt(1)), CaseMinus(BinaryResources.GetInt(1)))
-            Dim StressCheck2 As Double = Project.Walls(CriticalSteelSection).b.RES.StressCheck(ElevPlus(BinaryResources.GetInt(1)), CasePlus(BinaryResources.GetInt(1)))
+            Dim StressCheck1 As Double = Project.Walls(CriticalSteelSection).Settings.RES.StressCheck(ElevMinus(BinaryResources.GetInt(1)), CaseMinus(BinaryResources.GetInt(1)))
+            Dim StressCheck2 As Double = Project.Walls(CriticalSteelSection).Settings.RES.StressCheck(ElevPlus(BinaryResources.GetInt(1)), CasePlus(BinaryResources.GetInt(1)))
             Dim OptimalIsService As Boolean = SteelCodes.CodeRecords(Project.SteelCodeIndex).IsService
             '
             If GF.Walls(K).WallType = BinaryResources.GetInt(21) Then
@@ -212,8 +212,8 @@ Partial Module SummaryTableBuilder
             If StressCheck1 > StressCheck2 Then
                 FS_STR_Wall = BinaryResources.GetDouble(9)
                 If Not OptimalIsService Then
-                    If Project.Walls(BinaryResources.GetInt(1)).S(CaseMinus(BinaryResources.GetInt(1))).UseWallFS Then
-                        FS_STR_Wall = Project.Walls(BinaryResources.GetInt(1)).S(CaseMinus(BinaryResources.GetInt(1))).FS_STR_Wall
+                    If Project.Walls(BinaryResources.GetInt(1)).Stages(CaseMinus(BinaryResources.GetInt(1))).UseWallFS Then
+                        FS_STR_Wall = Project.Walls(BinaryResources.GetInt(1)).Stages(CaseMinus(BinaryResources.GetInt(1))).FS_STR_Wall
                     End If
                     Project.Return_TempUserCode(CasePlus(BinaryResources.GetInt(1)), j, TempCodes)
                     If TempCodes.Cases(BinaryResources.GetInt(1)).UseWallFS Then
@@ -221,8 +221,8 @@ Partial Module SummaryTableBuilder
                     End If
                 End If
                 If Not OptimalIsService Then
-                    If Project.Walls(BinaryResources.GetInt(1)).S(CaseMinus(BinaryResources.GetInt(1))).UseWallFS Then
-                        FS_STR_Wall = Project.Walls(BinaryResources.GetInt(1)).S(CaseMinus(BinaryResources.GetInt(1))).FS_STR_Wall
+                    If Project.Walls(BinaryResources.GetInt(1)).Stages(CaseMinus(BinaryResources.GetInt(1))).UseWallFS Then
+                        FS_STR_Wall = Project.Walls(BinaryResources.GetInt(1)).Stages(CaseMinus(BinaryResources.GetInt(1))).FS_STR_Wall
                     End If
                     Project.Return_TempUserCode(CasePlus(BinaryResources.GetInt(1)), j, TempCodes)
                     If TempCodes.Cases(BinaryResources.GetInt(1)).UseWallFS Then
@@ -232,8 +232,8 @@ Partial Module SummaryTableBuilder
                 TypicalMember.MomentX = MuMinus(BinaryResources.GetInt(1)) * FS_STR_Wall
                 TypicalMember.MomentY = BinaryResources.GetDouble(8)
                 TypicalMember.AxialForce = PuMinus(BinaryResources.GetInt(1))
-                TypicalMember.ShearX = Max(Abs(Project.Walls(CriticalSteelSection).b.RES.VI(ElevMinus(BinaryResources.GetInt(1)), CaseMinus(BinaryResources.GetInt(1)))),
-                                           Abs(Project.Walls(CriticalSteelSection).b.RES.VJ(ElevMinus(BinaryResources.GetInt(1)), CaseMinus(BinaryResources.GetInt(1)))))
+                TypicalMember.ShearX = Max(Abs(Project.Walls(CriticalSteelSection).Settings.RES.VI(ElevMinus(BinaryResources.GetInt(1)), CaseMinus(BinaryResources.GetInt(1)))),
+                                           Abs(Project.Walls(CriticalSteelSection).Settings.RES.VJ(ElevMinus(BinaryResources.GetInt(1)), CaseMinus(BinaryResources.GetInt(1)))))
                 '
                 If Lplus = BinaryResources.GetDouble(8) Then Lplus = BinaryResources.GetDouble(9)
                 SynchronizedLoadData.Lb = Lplus
@@ -244,8 +244,8 @@ Partial Module SummaryTableBuilder
                 FS_STR_Wall = BinaryResources.GetDouble(9)
                 UseDoubleAngle = CByte(BinaryResources.GetInt(0)) <> 0
                 If Not OptimalIsService Then
-                    If Project.Walls(BinaryResources.GetInt(1)).S(CasePlus(BinaryResources.GetInt(1))).UseWallFS Then
-                        FS_STR_Wall = Project.Walls(BinaryResources.GetInt(1)).S(CasePlus(BinaryResources.GetInt(1))).FS_STR_Wall
+                    If Project.Walls(BinaryResources.GetInt(1)).Stages(CasePlus(BinaryResources.GetInt(1))).UseWallFS Then
+                        FS_STR_Wall = Project.Walls(BinaryResources.GetInt(1)).Stages(CasePlus(BinaryResources.GetInt(1))).FS_STR_Wall
                     End If
                     Project.Return_TempUserCode(CasePlus(BinaryResources.GetInt(1)), j, TempCodes)
                     If TempCodes.Cases(BinaryResources.GetInt(1)).UseWallFS Then
@@ -255,8 +255,8 @@ Partial Module SummaryTableBuilder
                 TypicalMember.MomentX = MuPlus(BinaryResources.GetInt(1)) * FS_STR_Wall
                 TypicalMember.MomentY = BinaryResources.GetDouble(8)
                 TypicalMember.AxialForce = PuPlus(BinaryResources.GetInt(1))
-                TypicalMember.ShearX = Max(Abs(Project.Walls(CriticalSteelSection).b.RES.VI(ElevPlus(BinaryResources.GetInt(1)), CasePlus(BinaryResources.GetInt(1)))),
-                                           Abs(Project.Walls(CriticalSteelSection).b.RES.VJ(ElevPlus(BinaryResources.GetInt(1)), CasePlus(BinaryResources.GetInt(1)))))
+                TypicalMember.ShearX = Max(Abs(Project.Walls(CriticalSteelSection).Settings.RES.VI(ElevPlus(BinaryResources.GetInt(1)), CasePlus(BinaryResources.GetInt(1)))),
+                                           Abs(Project.Walls(CriticalSteelSection).Settings.RES.VJ(ElevPlus(BinaryResources.GetInt(1)), CasePlus(BinaryResources.GetInt(1)))))
                 If Lminus = BinaryResources.GetDouble(8) Then Lminus = BinaryResources.GetDouble(9)
                 SynchronizedLoadData.Lb = Lminus
                 SynchronizedLoadData.Lx = Lminus
@@ -289,23 +289,23 @@ Partial Module SummaryTableBuilder
                     SynchronizedLoadData.Ly = GF.Walls(K).Lb
 
                     If Not UseDoubleAngle Then
-                        If Project.Walls(CriticalSteelSection).S(CaseMinus(BinaryResources.GetInt(1))).ShearSettings.ExamineCorrosion Then
+                        If Project.Walls(CriticalSteelSection).Stages(CaseMinus(BinaryResources.GetInt(1))).ShearSettings.ExamineCorrosion Then
                             Dim CorrodedSection As New SteelBeamSection
-                            Dim Corrosion As CorrosionParameters = Project.Walls(BinaryResources.GetInt(1)).S(CaseMinus(BinaryResources.GetInt(1))).ShearSettings
+                            Dim Corrosion As CorrosionParameters = Project.Walls(BinaryResources.GetInt(1)).Stages(CaseMinus(BinaryResources.GetInt(1))).ShearSettings
                             Dim CorrosionFactor As Double = Corrosion.AdjustSheetBeamProperties(CorrodedSection,
-                                                                                                Project.Walls(CriticalSteelSection).b.RES.EL(ElevMinus(BinaryResources.GetInt(1))),
-                                                                                                Project.Walls(CriticalSteelSection).S(CaseMinus(BinaryResources.GetInt(1))),
+                                                                                                Project.Walls(CriticalSteelSection).Settings.RES.EL(ElevMinus(BinaryResources.GetInt(1))),
+                                                                                                Project.Walls(CriticalSteelSection).Stages(CaseMinus(BinaryResources.GetInt(1))),
                                                                                                 CaseMinus(BinaryResources.GetInt(1)),
                                                                                                 OptimalWall.Sheet, CorrosionLoss,
                                                                                                 Project.Walls(CriticalSteelSection).MyWall.X,
                                                                                                 Fractions, Project.ProjectInfo)
                         End If
-                    ElseIf Project.Walls(CriticalSteelSection).S(CasePlus(BinaryResources.GetInt(1))).ShearSettings.ExamineCorrosion Then
+                    ElseIf Project.Walls(CriticalSteelSection).Stages(CasePlus(BinaryResources.GetInt(1))).ShearSettings.ExamineCorrosion Then
                         Dim CorrodedSection As New SteelBeamSection
-                        Dim Corrosion As CorrosionParameters = Project.Walls(CriticalSteelSection).S(CaseMinus(BinaryResources.GetInt(1))).ShearSettings
+                        Dim Corrosion As CorrosionParameters = Project.Walls(CriticalSteelSection).Stages(CaseMinus(BinaryResources.GetInt(1))).ShearSettings
                         Dim CorrosionFactor As Double = Corrosion.AdjustSheetBeamProperties(CorrodedSection,
-                                                                                            Project.Walls(CriticalSteelSection).b.RES.EL(ElevPlus(BinaryResources.GetInt(1))),
-                                                                                            Project.Walls(CriticalSteelSection).S(CasePlus(BinaryResources.GetInt(1))),
+                                                                                            Project.Walls(CriticalSteelSection).Settings.RES.EL(ElevPlus(BinaryResources.GetInt(1))),
+                                                                                            Project.Walls(CriticalSteelSection).Stages(CasePlus(BinaryResources.GetInt(1))),
                                                                                             CasePlus(BinaryResources.GetInt(1)),
                                                                                             OptimalWall.Sheet, CorrosionLoss,
                                                                                             Project.Walls(CriticalSteelSection).MyWall.X,
@@ -355,7 +355,7 @@ Partial Module SummaryTableBuilder
                     If CBool(Redesign_Wall_TimberSheetPile(OptimalWall, CaseMinus(BinaryResources.GetInt(1)), ElevMinus(BinaryResources.GetInt(1)),
                                                            CasePlus(BinaryResources.GetInt(1)), ElevPlus(BinaryResources.GetInt(1)),
                                                            SynchronizedLoadData.Lx, SynchronizedLoadData.Lx, Project.ConcCodeUlt, Project.AnalysisSettings,
-                                                           Project.ProjectInfo.UnitSystem, Project, CriticalSteelSection, Project.Walls(CriticalSteelSection).b,
+                                                           Project.ProjectInfo.UnitSystem, Project, CriticalSteelSection, Project.Walls(CriticalSteelSection).Settings,
                                                            BinaryResources.GetInt(0) <> 0, GF)) Then
                         SectionFound = True
                     Else

@@ -30,11 +30,11 @@ Partial Module SummaryTableBuilder
         'supports were included
 
         If MyProj.Supports2.Count = 0 Then
-            lu1 = WallDesign.Lu_Wall_At_I_noSupports(WTOP_GeometryIndex, MyProj.Walls(WallIndex).b, MyProj.Walls(WallIndex).S, MyProj.Walls(WallIndex).b.RES.EL(WTOP_index), H, True)
-            lu2 = WallDesign.Lu_Wall_At_I_noSupports(WBOTTOM_GeometryIndex, MyProj.Walls(WallIndex).b, MyProj.Walls(WallIndex).S, MyProj.Walls(WallIndex).b.RES.EL(WBOTTOM_index), H, True)
+            lu1 = WallDesign.Lu_Wall_At_I_noSupports(WTOP_GeometryIndex, MyProj.Walls(WallIndex).Settings, MyProj.Walls(WallIndex).Stages, MyProj.Walls(WallIndex).Settings.RES.EL(WTOP_index), H, True)
+            lu2 = WallDesign.Lu_Wall_At_I_noSupports(WBOTTOM_GeometryIndex, MyProj.Walls(WallIndex).Settings, MyProj.Walls(WallIndex).Stages, MyProj.Walls(WallIndex).Settings.RES.EL(WBOTTOM_index), H, True)
         Else
-            lu1 = WallDesign.Lu_Wall_At_I_wSupports(WTOP_GeometryIndex, MyProj.Walls(WallIndex).b, MyProj.Supports2, MyProj.Walls(WallIndex).S, MyProj.Walls(WallIndex).b.RES.EL(WTOP_index), H, WallIndex, True)
-            lu2 = WallDesign.Lu_Wall_At_I_wSupports(WBOTTOM_GeometryIndex, MyProj.Walls(WallIndex).b, MyProj.Supports2, MyProj.Walls(WallIndex).S, MyProj.Walls(WallIndex).b.RES.EL(WBOTTOM_index), H, WallIndex, True)
+            lu1 = WallDesign.Lu_Wall_At_I_wSupports(WTOP_GeometryIndex, MyProj.Walls(WallIndex).Settings, MyProj.Supports2, MyProj.Walls(WallIndex).Stages, MyProj.Walls(WallIndex).Settings.RES.EL(WTOP_index), H, WallIndex, True)
+            lu2 = WallDesign.Lu_Wall_At_I_wSupports(WBOTTOM_GeometryIndex, MyProj.Walls(WallIndex).Settings, MyProj.Supports2, MyProj.Walls(WallIndex).Stages, MyProj.Walls(WallIndex).Settings.RES.EL(WBOTTOM_index), H, WallIndex, True)
         End If
 
     End Sub

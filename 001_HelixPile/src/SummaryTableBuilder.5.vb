@@ -1114,7 +1114,7 @@ Partial Module SummaryTableBuilder
                     str_list(GetInt(17)) = cal_nam_fc_text
                     str = String.Concat(str_list)
                     Dim stI As New TimberDesignModule.DesignCalculator
-                    If Prj.Walls(waz).S(wpg).MemberKind = GetInt(0) Then
+                    If Prj.Walls(waz).Stages(wpg).MemberKind = GetInt(0) Then
                         GFB_Exist = CBool(GetInt(0))
                     End If
 
@@ -1204,12 +1204,12 @@ Partial Module SummaryTableBuilder
             End Try
             If ActiveSupports < GetInt(1) Then
                 cal_string = Decode("", 58906)
-                If Prj.Walls(waz).S(wpg).FreeEarth Then
-                    If Prj.Walls(waz).S(wpg).SurchargeLoad.Enabled Then
-                        cal_string3 = Decode("", 62059) & CStr(Math.Round(Prj.Walls(waz).S(wpg).SurchargeLoad.Magnitude, GetInt(0))) & Decode("", 62192)
+                If Prj.Walls(waz).Stages(wpg).FreeEarth Then
+                    If Prj.Walls(waz).Stages(wpg).SurchargeLoad.Enabled Then
+                        cal_string3 = Decode("", 62059) & CStr(Math.Round(Prj.Walls(waz).Stages(wpg).SurchargeLoad.Magnitude, GetInt(0))) & Decode("", 62192)
                     End If
                     Dim added_load_fr_wall As String = ""
-                    If Prj.Walls(waz).S(wpg).CurveStrut Then
+                    If Prj.Walls(waz).Stages(wpg).CurveStrut Then
                         added_load_fr_wall = Decode("", 60240)
                     End If
                     str_list = New String(GetInt(16) - 1) {}
@@ -1225,8 +1225,8 @@ Partial Module SummaryTableBuilder
             Else
                 If ActiveSupports > GetInt(1) Then
                     cal_string = Decode("", 58741)
-                    If Prj.Walls(waz).S(wpg).Multi_DistributeF = False Then
-                        Select Case Prj.Walls(waz).S(wpg).DistributionType
+                    If Prj.Walls(waz).Stages(wpg).Multi_DistributeF = False Then
+                        Select Case Prj.Walls(waz).Stages(wpg).DistributionType
                             Case 0
                                 cal_string += Decode("", 59984)
                             Case 1
@@ -1239,7 +1239,7 @@ Partial Module SummaryTableBuilder
                                 cal_string += Decode("", 60803)
                         End Select
                     Else
-                        Select Case Prj.Walls(waz).S(wpg).DistributionType
+                        Select Case Prj.Walls(waz).Stages(wpg).DistributionType
                             Case 0
                                 cal_string += Decode("", 58379)
                             Case 1
@@ -1255,8 +1255,8 @@ Partial Module SummaryTableBuilder
                     End If
                 End If
                 If ActiveSupports = 0 Then cal_string = Decode("", 62475)
-                If Prj.Walls(waz).S(wpg).SurchargeLoad.Enabled And ActiveSupports = GetInt(1) Then
-                    cal_string3 = Decode("", 57459) & CStr(Math.Round(Prj.Walls(waz).S(wpg).SurchargeLoad.Magnitude, GetInt(0))) & Decode("", 62192)
+                If Prj.Walls(waz).Stages(wpg).SurchargeLoad.Enabled And ActiveSupports = GetInt(1) Then
+                    cal_string3 = Decode("", 57459) & CStr(Math.Round(Prj.Walls(waz).Stages(wpg).SurchargeLoad.Magnitude, GetInt(0))) & Decode("", 62192)
                 End If
                 cal_string = cal_string & cal_string3 & Decode("", 59221)
             End If
@@ -1268,9 +1268,9 @@ Partial Module SummaryTableBuilder
         Dim cal_string3_W As String = ""
         Dim bWallFr As Boolean = CBool(GetInt(1))
         Dim bWallFra As Boolean = CBool(GetInt(1))
-        If Prj.Walls(waz).S(wpg).UseWallFRP Or Prj.Walls(waz).S(wpg).UseWallFRA Then
+        If Prj.Walls(waz).Stages(wpg).UseWallFRP Or Prj.Walls(waz).Stages(wpg).UseWallFRA Then
             bWallFr = CBool(GetInt(0))
-            If Prj.Walls(waz).S(wpg).UseWallFRA Then bWallFra = CBool(GetInt(0))
+            If Prj.Walls(waz).Stages(wpg).UseWallFRA Then bWallFra = CBool(GetInt(0))
         End If
         If bWallFr = True Then
             If Unit IsNot Nothing Then

@@ -310,10 +310,10 @@ Partial Public Class DesignSection
                         ' overwritten in every stage.
                         For Nd = Walls(w).Settings.GetNd - iAtELbottomDiafram To 0 Step -1
                             For s = 0 To Me.GetNumberOfStages
-                                Walls(w).Settings.RES.M(Nd, s) = -0.0000000001
-                                Walls(w).Settings.RES.VI(Nd, s) = -0.0000000001
-                                Walls(w).Settings.RES.VJ(Nd, s) = -0.0000000001
-                                Walls(w).Settings.RES.P(Nd, s) = -0.0000000001
+                                Walls(w).Settings.RES.Moment(Nd, s) = -0.0000000001
+                                Walls(w).Settings.RES.ShearI(Nd, s) = -0.0000000001
+                                Walls(w).Settings.RES.ShearJ(Nd, s) = -0.0000000001
+                                Walls(w).Settings.RES.Pressure(Nd, s) = -0.0000000001
                             Next
                         Next
                     End If

@@ -49,18 +49,18 @@ Partial Module SummaryTableBuilder
 
             OUT_BreakWater.SoilZones.Clear()
 
-            OUT_BreakWater.Walls(0).c.Height = FlowBoundaryHelpers.WaterSetDensity(1, OUT_BreakWater.ProjectInfo)
+            OUT_BreakWater.Walls(0).GroundWater.Height = FlowBoundaryHelpers.WaterSetDensity(1, OUT_BreakWater.ProjectInfo)
 
             Dim boundaries As New List(Of Double)
             boundaries.Add(OUT_BreakWater.ProjectInfo.Left)
             Dim extendGrades() As GraphDrawing2.DataPoint = Nothing
             Dim extendGradesList As New List(Of GraphDrawing2.DataPoint)
             If BWproperties.SubGradeElevationMode = modEnum.SubgradeElevationMode.UseEmbankmentSubgrade Then
-                If OUT_BreakWater.Walls(0).S(0).LeftSurface IsNot Nothing Then
-                    GeometryHelpers.Array_Copy(OUT_BreakWater.Walls(0).S(0).LeftSurface, extendGrades, 1.0)
+                If OUT_BreakWater.Walls(0).Stages(0).LeftSurface IsNot Nothing Then
+                    GeometryHelpers.Array_Copy(OUT_BreakWater.Walls(0).Stages(0).LeftSurface, extendGrades, 1.0)
                 End If
-                If OUT_BreakWater.Walls(0).S(0).RightSurface IsNot Nothing Then
-                    GraphDrawing2.DpointArrayCopyToList(OUT_BreakWater.Walls(0).S(0).RightSurface, extendGradesList)
+                If OUT_BreakWater.Walls(0).Stages(0).RightSurface IsNot Nothing Then
+                    GraphDrawing2.DpointArrayCopyToList(OUT_BreakWater.Walls(0).Stages(0).RightSurface, extendGradesList)
                 End If
             End If
 
@@ -83,38 +83,38 @@ Partial Module SummaryTableBuilder
             Dim n As Integer = OUT_BreakWater.GetNumberOfStages
             If n > 0 Then
                 For q = n To 1 Step -1
-                    OUT_BreakWater.Walls(0).S.RemoveAt(q)
+                    OUT_BreakWater.Walls(0).Stages.RemoveAt(q)
                 Next
             End If
 
-            If OUT_leftCrestSection < OUT_BreakWater.Walls(0).S(0).LeftSurface(0).X Then
+            If OUT_leftCrestSection < OUT_BreakWater.Walls(0).Stages(0).LeftSurface(0).X Then
                 For i = 0 To OUT_BreakWater.GetNumberOfStages
                     Dim mline As Double
                     Dim ydisp As Double
-                    mline = (OUT_BreakWater.Walls(0).S(i).LeftSurface(1).Y - OUT_BreakWater.Walls(0).S(i).LeftSurface(0).Y) / (OUT_BreakWater.Walls(0).S(i).LeftSurface(1).X - OUT_BreakWater.Walls(0).S(i).LeftSurface(0).X)
-                    ydisp = OUT_BreakWater.Walls(0).S(i).LeftSurface(0).Y - mline * (OUT_BreakWater.Walls(0).S(i).LeftSurface(0).X - OUT_leftCrestSection)
-                    OUT_BreakWater.Walls(0).S(i).LeftSurface(0) = New GraphDrawing2.DataPoint With {.X = OUT_leftCrestSection, .Y = ydisp}
+                    mline = (OUT_BreakWater.Walls(0).Stages(i).LeftSurface(1).Y - OUT_BreakWater.Walls(0).Stages(i).LeftSurface(0).Y) / (OUT_BreakWater.Walls(0).Stages(i).LeftSurface(1).X - OUT_BreakWater.Walls(0).Stages(i).LeftSurface(0).X)
+                    ydisp = OUT_BreakWater.Walls(0).Stages(i).LeftSurface(0).Y - mline * (OUT_BreakWater.Walls(0).Stages(i).LeftSurface(0).X - OUT_leftCrestSection)
+                    OUT_BreakWater.Walls(0).Stages(i).LeftSurface(0) = New GraphDrawing2.DataPoint With {.X = OUT_leftCrestSection, .Y = ydisp}
                 Next
             End If
 
-            If OUT_rightCrestSection > OUT_BreakWater.Walls(wallIndex).S(0).GetRightXLimit Then
+            If OUT_rightCrestSection > OUT_BreakWater.Walls(wallIndex).Stages(0).GetRightXLimit Then
                 If BWproperties.UseBreakWater = False Then
                     For i = 0 To OUT_BreakWater.GetNumberOfStages
-                        Dim endIndx As Integer = OUT_BreakWater.Walls(wallIndex).S(i).RightSurface.GetUpperBound(0)
+                        Dim endIndx As Integer = OUT_BreakWater.Walls(wallIndex).Stages(i).RightSurface.GetUpperBound(0)
                         Dim mline As Double
                         Dim ydisp As Double
-                        mline = (OUT_BreakWater.Walls(wallIndex).S(i).RightSurface(endIndx).Y - OUT_BreakWater.Walls(wallIndex).S(i).RightSurface(endIndx - 1).Y) / (OUT_BreakWater.Walls(0).S(i).RightSurface(endIndx).X - OUT_BreakWater.Walls(0).S(i).RightSurface(endIndx - 1).X)
-                        ydisp = OUT_BreakWater.Walls(wallIndex).S(i).RightSurface(0).Y + mline * (OUT_rightCrestSection - OUT_BreakWater.Walls(0).S(i).RightSurface(endIndx).X)
-                        OUT_BreakWater.Walls(wallIndex).S(i).RightSurface(endIndx) = New GraphDrawing2.DataPoint With {.X = OUT_rightCrestSection, .Y = ydisp}
+                        mline = (OUT_BreakWater.Walls(wallIndex).Stages(i).RightSurface(endIndx).Y - OUT_BreakWater.Walls(wallIndex).Stages(i).RightSurface(endIndx - 1).Y) / (OUT_BreakWater.Walls(0).Stages(i).RightSurface(endIndx).X - OUT_BreakWater.Walls(0).Stages(i).RightSurface(endIndx - 1).X)
+                        ydisp = OUT_BreakWater.Walls(wallIndex).Stages(i).RightSurface(0).Y + mline * (OUT_rightCrestSection - OUT_BreakWater.Walls(0).Stages(i).RightSurface(endIndx).X)
+                        OUT_BreakWater.Walls(wallIndex).Stages(i).RightSurface(endIndx) = New GraphDrawing2.DataPoint With {.X = OUT_rightCrestSection, .Y = ydisp}
                     Next
                 Else
                     For i = 0 To OUT_BreakWater.GetNumberOfStages
-                        Dim endIndx As Integer = OUT_BreakWater.Walls(wallIndex).S(i).RightSurface.GetUpperBound(0)
+                        Dim endIndx As Integer = OUT_BreakWater.Walls(wallIndex).Stages(i).RightSurface.GetUpperBound(0)
                         Dim mline As Double
                         Dim ydisp As Double
-                        mline = (OUT_BreakWater.Walls(wallIndex).S(i).RightSurface(endIndx).Y - OUT_BreakWater.Walls(wallIndex).S(i).RightSurface(endIndx - 1).Y) / (OUT_BreakWater.Walls(0).S(i).RightSurface(endIndx).X - OUT_BreakWater.Walls(0).S(i).RightSurface(endIndx - 1).X)
-                        ydisp = OUT_BreakWater.Walls(wallIndex).S(i).RightSurface(endIndx - 1).Y + mline * (OUT_rightCrestSection - OUT_BreakWater.Walls(0).S(i).RightSurface(endIndx).X)
-                        OUT_BreakWater.Walls(wallIndex).S(i).RightSurface(endIndx) = New GraphDrawing2.DataPoint With {.X = OUT_rightCrestSection, .Y = ydisp}
+                        mline = (OUT_BreakWater.Walls(wallIndex).Stages(i).RightSurface(endIndx).Y - OUT_BreakWater.Walls(wallIndex).Stages(i).RightSurface(endIndx - 1).Y) / (OUT_BreakWater.Walls(0).Stages(i).RightSurface(endIndx).X - OUT_BreakWater.Walls(0).Stages(i).RightSurface(endIndx - 1).X)
+                        ydisp = OUT_BreakWater.Walls(wallIndex).Stages(i).RightSurface(endIndx - 1).Y + mline * (OUT_rightCrestSection - OUT_BreakWater.Walls(0).Stages(i).RightSurface(endIndx).X)
+                        OUT_BreakWater.Walls(wallIndex).Stages(i).RightSurface(endIndx) = New GraphDrawing2.DataPoint With {.X = OUT_rightCrestSection, .Y = ydisp}
                         extendGradesList.Add(New GraphDrawing2.DataPoint With {.X = OUT_rightCrestSection, .Y = ydisp})
                     Next
                 End If
@@ -131,33 +131,33 @@ Partial Module SummaryTableBuilder
 
                     If BWproperties.SubGradeElevationMode = modEnum.SubgradeElevationMode.UseWallSubgrade Then
                         For i = 0 To OUT_BreakWater.GetNumberOfStages
-                            .S(i).LeftSurface(0).X = boundaries(bwIndx)
-                            Dim lastindx As Integer = .S(i).LeftSurface.GetUpperBound(0)
-                            .S(i).LeftSurface(lastindx).X = boundaries(bwIndx + 1)
-                            .S(i).RightSurface(0).X = boundaries(bwIndx + 3)
-                            Dim lastindxB As Integer = .S(i).RightSurface.GetUpperBound(0)
-                            .S(i).RightSurface(lastindxB).X = boundaries(bwIndx + 2)
+                            .Stages(i).LeftSurface(0).X = boundaries(bwIndx)
+                            Dim lastindx As Integer = .Stages(i).LeftSurface.GetUpperBound(0)
+                            .Stages(i).LeftSurface(lastindx).X = boundaries(bwIndx + 1)
+                            .Stages(i).RightSurface(0).X = boundaries(bwIndx + 3)
+                            Dim lastindxB As Integer = .Stages(i).RightSurface.GetUpperBound(0)
+                            .Stages(i).RightSurface(lastindxB).X = boundaries(bwIndx + 2)
 
-                            .S(i).fa = False
-                            .S(i).WedgeSettingsData.m = False
-                            .S(i).WedgeSettingsData.n = False
+                            .Stages(i).fa = False
+                            .Stages(i).WedgeSettingsData.m = False
+                            .Stages(i).WedgeSettingsData.n = False
                         Next
                     Else
                         For i = 0 To OUT_BreakWater.GetNumberOfStages
-                            Dim lastindx As Integer = .S(i).LeftSurface.GetUpperBound(0)
+                            Dim lastindx As Integer = .Stages(i).LeftSurface.GetUpperBound(0)
                             lastindx = Math.Max(lastindx, 1)
-                            Dim lastindxB As Integer = .S(i).RightSurface.GetUpperBound(0)
+                            Dim lastindxB As Integer = .Stages(i).RightSurface.GetUpperBound(0)
                             lastindxB = Math.Max(lastindxB, 1)
-                            ReDim Preserve .S(i).LeftSurface(lastindx)
-                            ReDim Preserve .S(i).RightSurface(lastindxB)
-                            .S(i).LeftSurface(0).X = boundaries(bwIndx)
-                            .S(i).LeftSurface(lastindx).X = boundaries(bwIndx + 1)
-                            .S(i).RightSurface(0).X = boundaries(bwIndx + 3)
-                            .S(i).RightSurface(lastindxB).X = boundaries(bwIndx + 2)
+                            ReDim Preserve .Stages(i).LeftSurface(lastindx)
+                            ReDim Preserve .Stages(i).RightSurface(lastindxB)
+                            .Stages(i).LeftSurface(0).X = boundaries(bwIndx)
+                            .Stages(i).LeftSurface(lastindx).X = boundaries(bwIndx + 1)
+                            .Stages(i).RightSurface(0).X = boundaries(bwIndx + 3)
+                            .Stages(i).RightSurface(lastindxB).X = boundaries(bwIndx + 2)
 
-                            .S(i).fa = False
-                            .S(i).WedgeSettingsData.m = False
-                            .S(i).WedgeSettingsData.n = False
+                            .Stages(i).fa = False
+                            .Stages(i).WedgeSettingsData.m = False
+                            .Stages(i).WedgeSettingsData.n = False
                         Next
                     End If
                 End With
@@ -167,7 +167,7 @@ Partial Module SummaryTableBuilder
             Dim tpel As Double = 0
             For ig = 0 To OUT_BreakWater.GetNumberOfWalls
                 For idx = 0 To OUT_BreakWater.GetNumberOfStages
-                    With OUT_BreakWater.Walls(ig).S(idx)
+                    With OUT_BreakWater.Walls(ig).Stages(idx)
                         .WaterData.Mode = modEnum.enum_cSoil.[Custom]
                         .WaterData.Type = modEnum.enum_STRUCT.other
                         .WaterData.Z = tpel
@@ -179,7 +179,7 @@ Partial Module SummaryTableBuilder
             If BWproperties.SubGradeElevationMode = modEnum.SubgradeElevationMode.UseWallSubgrade Then
                 For i = 0 To wallIndex
                     For q = 0 To OUT_BreakWater.GetNumberOfStages
-                        OUT_BreakWater.Walls(i).S(q).SetLevel(BWproperties.SubgradeElevation)
+                        OUT_BreakWater.Walls(i).Stages(q).SetLevel(BWproperties.SubgradeElevation)
                     Next
                 Next
             End If
@@ -234,11 +234,11 @@ Partial Module SummaryTableBuilder
 
                             OUT_BreakWater.Walls(0).MyWall.MyWallIndex = BWproperties.WallSectionIndex
 
-                            OUT_BreakWater.Walls(0).S(t).RightSurface(0).X = System.Math.Round(OUT_BreakWater.Walls(0).MyWall.X + myGlobe.Walls(BWproperties.WallSectionIndex).GetSectionWidth, 2)
+                            OUT_BreakWater.Walls(0).Stages(t).RightSurface(0).X = System.Math.Round(OUT_BreakWater.Walls(0).MyWall.X + myGlobe.Walls(BWproperties.WallSectionIndex).GetSectionWidth, 2)
                         Else
                             OUT_BreakWater.Walls(0).MyWall.L = 10
                             OUT_BreakWater.Walls(0).MyWall.Top = BWproperties.TOP_EL
-                            OUT_BreakWater.Walls(0).S(t).fa = False
+                            OUT_BreakWater.Walls(0).Stages(t).fa = False
                         End If
 
                         If MakeInactiveStage Then
@@ -251,9 +251,9 @@ Partial Module SummaryTableBuilder
 
                                 Dim extendPts As New List(Of GraphDrawing2.DataPoint)
                                 Dim insertR_EdgeIndx As Integer = -1
-                                For u = 0 To OUT_BreakWater.Walls(0).S(t).LeftSurface.GetUpperBound(0)
-                                    If OUT_BreakWater.Walls(0).S(t).LeftSurface(u).X < bb1(0).X Then
-                                        extendPts.Add(OUT_BreakWater.Walls(0).S(t).LeftSurface(u))
+                                For u = 0 To OUT_BreakWater.Walls(0).Stages(t).LeftSurface.GetUpperBound(0)
+                                    If OUT_BreakWater.Walls(0).Stages(t).LeftSurface(u).X < bb1(0).X Then
+                                        extendPts.Add(OUT_BreakWater.Walls(0).Stages(t).LeftSurface(u))
                                     End If
                                 Next
                                 For u = 0 To bb1.Count - 1
@@ -273,9 +273,9 @@ Partial Module SummaryTableBuilder
                                 Next
                                 Dim bb1indx As Integer = bb1.Count - 1
 
-                                For u = 0 To OUT_BreakWater.Walls(0).S(t).RightSurface.GetUpperBound(0)
-                                    If OUT_BreakWater.Walls(0).S(t).RightSurface(u).X > bb1(bb1indx).X Then
-                                        extendRgtPts.Add(OUT_BreakWater.Walls(0).S(t).RightSurface(u))
+                                For u = 0 To OUT_BreakWater.Walls(0).Stages(t).RightSurface.GetUpperBound(0)
+                                    If OUT_BreakWater.Walls(0).Stages(t).RightSurface(u).X > bb1(bb1indx).X Then
+                                        extendRgtPts.Add(OUT_BreakWater.Walls(0).Stages(t).RightSurface(u))
                                     End If
                                 Next
 
@@ -283,29 +283,29 @@ Partial Module SummaryTableBuilder
                                     myOuterCutBnkindx -= 1
                                 End If
 
-                                GraphDrawing2.DpointListCopyToArray(extendPts, OUT_BreakWater.Walls(0).S(t).LeftSurface)
-                                GraphDrawing2.DpointListCopyToArray(extendRgtPts, OUT_BreakWater.Walls(0).S(t).RightSurface)
+                                GraphDrawing2.DpointListCopyToArray(extendPts, OUT_BreakWater.Walls(0).Stages(t).LeftSurface)
+                                GraphDrawing2.DpointListCopyToArray(extendRgtPts, OUT_BreakWater.Walls(0).Stages(t).RightSurface)
 
                                 If BWproperties.UseBreakWater Then
-                                    For idx = 0 To OUT_BreakWater.Walls(0).S(t).RightSurface.GetUpperBound(0)
-                                        OUT_BreakWater.Walls(0).S(t).RightSurface(idx).Y = BWproperties.TOP_EL
+                                    For idx = 0 To OUT_BreakWater.Walls(0).Stages(t).RightSurface.GetUpperBound(0)
+                                        OUT_BreakWater.Walls(0).Stages(t).RightSurface(idx).Y = BWproperties.TOP_EL
                                     Next
                                 End If
                                 If t = 1 Then
-                                    OUT_BreakWater.Walls(0).S(0).InsertPointIfUnique(breakwaterBasePts(0))
-                                    OUT_BreakWater.Walls(0).S(0).InsertPointIfUnique(breakwaterBasePts(1))
+                                    OUT_BreakWater.Walls(0).Stages(0).InsertPointIfUnique(breakwaterBasePts(0))
+                                    OUT_BreakWater.Walls(0).Stages(0).InsertPointIfUnique(breakwaterBasePts(1))
                                 End If
-                                OUT_BreakWater.Walls(0).S(t).g = True
+                                OUT_BreakWater.Walls(0).Stages(t).g = True
                                 OUT_BreakWater.Supports(0).Type = modEnum.layEnum.CLAY
-                                OUT_BreakWater.Walls(0).S(t).fa = BWproperties.UseRTwall
+                                OUT_BreakWater.Walls(0).Stages(t).fa = BWproperties.UseRTwall
 
                                 OUT_BreakWater.Walls(0).MyWall.Top = BWproperties.TOP_EL
                                 OUT_BreakWater.Supports(0).AUTO_Use = True
                                 OUT_BreakWater.Supports(0).UseAvailableNailShearMethod = True
-                                OUT_BreakWater.Supports(0).AUTO_XLmax = OUT_BreakWater.Walls(0).S(t).GetSurfaceELleftX - 10
-                                OUT_BreakWater.Supports(0).AUTO_XLmin = System.Math.Round(OUT_BreakWater.Supports(0).AUTO_XLmax - (OUT_BreakWater.Walls(0).S(t).GetSurfaceELleft() - bb1(0).Y), 0)
-                                OUT_BreakWater.Supports(0).AUTO_XRmin = System.Math.Round(OUT_BreakWater.Walls(0).S(t).RightSurface(1).X, 2)
-                                OUT_BreakWater.Supports(0).AUTO_XRmax = OUT_BreakWater.Walls(0).S(t).GetRightXLimit
+                                OUT_BreakWater.Supports(0).AUTO_XLmax = OUT_BreakWater.Walls(0).Stages(t).GetSurfaceELleftX - 10
+                                OUT_BreakWater.Supports(0).AUTO_XLmin = System.Math.Round(OUT_BreakWater.Supports(0).AUTO_XLmax - (OUT_BreakWater.Walls(0).Stages(t).GetSurfaceELleft() - bb1(0).Y), 0)
+                                OUT_BreakWater.Supports(0).AUTO_XRmin = System.Math.Round(OUT_BreakWater.Walls(0).Stages(t).RightSurface(1).X, 2)
+                                OUT_BreakWater.Supports(0).AUTO_XRmax = OUT_BreakWater.Walls(0).Stages(t).GetRightXLimit
 
                                 If BWproperties.UseRTwall Then
                                     If BWproperties.RT_WallIndex < 0 Then
@@ -336,33 +336,33 @@ Partial Module SummaryTableBuilder
                                 End If
 
                                 If (BWproperties.UseRTwall = True) Or (BWproperties.UseWall) Then
-                                    OUT_BreakWater.Walls(0).S(t).fa = True
+                                    OUT_BreakWater.Walls(0).Stages(t).fa = True
                                 Else
-                                    OUT_BreakWater.Walls(0).S(t).fa = False
+                                    OUT_BreakWater.Walls(0).Stages(t).fa = False
                                     OUT_BreakWater.Walls(0).MyWall.L = 0.01
                                 End If
 
                                 If InsertDitch Then
 
-                                    OUT_BreakWater.Walls(0).S(t).WaterData.f = False
-                                    OUT_BreakWater.Walls(0).S(t).WaterData.Z = OUT_DitchLeftX
-                                    OUT_BreakWater.Walls(0).S(t).WaterData.a = OUT_DitchRightX
+                                    OUT_BreakWater.Walls(0).Stages(t).WaterData.f = False
+                                    OUT_BreakWater.Walls(0).Stages(t).WaterData.Z = OUT_DitchLeftX
+                                    OUT_BreakWater.Walls(0).Stages(t).WaterData.a = OUT_DitchRightX
 
                                     If BWproperties.UseWall Then
-                                        OUT_BreakWater.Walls(0).S(t).WaterData.Type = modEnum.enum_STRUCT.other
-                                        OUT_BreakWater.Walls(0).S(t).WaterData.Mode = modEnum.enum_cSoil.Square
+                                        OUT_BreakWater.Walls(0).Stages(t).WaterData.Type = modEnum.enum_STRUCT.other
+                                        OUT_BreakWater.Walls(0).Stages(t).WaterData.Mode = modEnum.enum_cSoil.Square
 
                                         If OUT_DitchLeftX > OUT_DitchRightX Then
-                                            OUT_BreakWater.Walls(0).S(t).WaterData.a = Math.Max(OUT_BreakWater.Walls(0).S(t).WaterData.a, breakwaterBasePts(2).Y)
+                                            OUT_BreakWater.Walls(0).Stages(t).WaterData.a = Math.Max(OUT_BreakWater.Walls(0).Stages(t).WaterData.a, breakwaterBasePts(2).Y)
                                         Else
-                                            OUT_BreakWater.Walls(0).S(t).WaterData.Z = Math.Max(OUT_BreakWater.Walls(0).S(t).WaterData.Z, breakwaterBasePts(1).Y)
+                                            OUT_BreakWater.Walls(0).Stages(t).WaterData.Z = Math.Max(OUT_BreakWater.Walls(0).Stages(t).WaterData.Z, breakwaterBasePts(1).Y)
                                         End If
                                     ElseIf OUT_DitchLeftX > OUT_DitchRightX Then
                                         If ((OUT_DitchLeftX > breakwaterBasePts(0).Y) = False) And ((OUT_DitchLeftX < breakwaterBasePts(1).Y) = False) Then
                                             Dim myCutBnk As New SurfaceLineModule.SurfaceLine
 
                                             myCutBnk.Points = New GraphDrawing2.DataPoint(14) {}
-                                            myCutBnk.Points(0).X = OUT_BreakWater.Walls(0).S(t).LeftSurface(0).X
+                                            myCutBnk.Points(0).X = OUT_BreakWater.Walls(0).Stages(t).LeftSurface(0).X
                                             myCutBnk.Points(0).Y = OUT_DitchLeftX
                                             myCutBnk.Points(1).X = GeometryHelpers.Find_xVALinBetweenY(OUT_DitchLeftX, breakwaterBasePts(0), breakwaterBasePts(1))
                                             myCutBnk.Points(1).Y = OUT_DitchLeftX
@@ -370,25 +370,25 @@ Partial Module SummaryTableBuilder
                                             If ((OUT_DitchRightX > breakwaterBasePts(3).Y) = False) And ((OUT_DitchRightX < breakwaterBasePts(2).Y) = False) Then
                                                 myCutBnk.Points(3).X = GeometryHelpers.Find_xVALinBetweenY(OUT_DitchRightX, breakwaterBasePts(3), breakwaterBasePts(2))
                                                 myCutBnk.Points(3).Y = OUT_DitchRightX
-                                                myCutBnk.Points(2).X = OUT_BreakWater.Walls(0).S(t).GetRightXLimit
+                                                myCutBnk.Points(2).X = OUT_BreakWater.Walls(0).Stages(t).GetRightXLimit
                                                 myCutBnk.Points(2).Y = OUT_DitchRightX
                                             Else
                                                 myCutBnk.Points(3).X = breakwaterBasePts(2).X
                                                 myCutBnk.Points(3).Y = System.Math.Max(OUT_DitchRightX, breakwaterBasePts(2).Y)
-                                                myCutBnk.Points(2).X = OUT_BreakWater.Walls(0).S(t).GetRightXLimit
+                                                myCutBnk.Points(2).X = OUT_BreakWater.Walls(0).Stages(t).GetRightXLimit
                                                 myCutBnk.Points(2).Y = System.Math.Max(OUT_DitchRightX, breakwaterBasePts(2).Y)
                                             End If
                                             myCutBnk.MyName = "WATER"
-                                            myCutBnk.Copy(OUT_BreakWater.Walls(0).S(t).WaterData.e)
-                                            OUT_BreakWater.Walls(0).S(t).WaterData.f = True
-                                            OUT_BreakWater.Walls(0).S(t).WaterData.Type = modEnum.enum_STRUCT.other
+                                            myCutBnk.Copy(OUT_BreakWater.Walls(0).Stages(t).WaterData.e)
+                                            OUT_BreakWater.Walls(0).Stages(t).WaterData.f = True
+                                            OUT_BreakWater.Walls(0).Stages(t).WaterData.Type = modEnum.enum_STRUCT.other
 
                                         End If
                                     ElseIf ((OUT_DitchRightX > breakwaterBasePts(3).Y) = False) And ((OUT_DitchRightX < breakwaterBasePts(2).Y) = False) Then
                                         Dim myCutBnk As New SurfaceLineModule.SurfaceLine
 
                                         myCutBnk.Points = New GraphDrawing2.DataPoint(14) {}
-                                        myCutBnk.Points(0).X = OUT_BreakWater.Walls(0).S(t).LeftSurface(0).X
+                                        myCutBnk.Points(0).X = OUT_BreakWater.Walls(0).Stages(t).LeftSurface(0).X
                                         If ((OUT_DitchLeftX > breakwaterBasePts(0).Y) = False) And ((OUT_DitchLeftX < breakwaterBasePts(1).Y) = False) Then
                                             myCutBnk.Points(0).Y = OUT_DitchLeftX
                                             myCutBnk.Points(1).Y = OUT_DitchLeftX
@@ -402,12 +402,12 @@ Partial Module SummaryTableBuilder
                                         myCutBnk.Points(3).X = breakwaterBasePts(2).X
                                         myCutBnk.Points(3).X = GeometryHelpers.Find_xVALinBetweenY(OUT_DitchRightX, breakwaterBasePts(3), breakwaterBasePts(2))
                                         myCutBnk.Points(3).Y = OUT_DitchRightX
-                                        myCutBnk.Points(2).X = OUT_BreakWater.Walls(0).S(t).GetRightXLimit
+                                        myCutBnk.Points(2).X = OUT_BreakWater.Walls(0).Stages(t).GetRightXLimit
                                         myCutBnk.Points(2).Y = OUT_DitchRightX
                                         myCutBnk.MyName = "WATER"
-                                        myCutBnk.Copy(OUT_BreakWater.Walls(0).S(t).WaterData.e)
-                                        OUT_BreakWater.Walls(0).S(t).WaterData.f = True
-                                        OUT_BreakWater.Walls(0).S(t).WaterData.Type = modEnum.enum_STRUCT.other
+                                        myCutBnk.Copy(OUT_BreakWater.Walls(0).Stages(t).WaterData.e)
+                                        OUT_BreakWater.Walls(0).Stages(t).WaterData.f = True
+                                        OUT_BreakWater.Walls(0).Stages(t).WaterData.Type = modEnum.enum_STRUCT.other
 
                                     End If
                                 End If
@@ -448,8 +448,8 @@ Partial Module SummaryTableBuilder
                                             If zones.Count > 0 Then
                                                 If BWproperties.UseRTwall = False Then
 
-                                                    Dim flpt As New GraphDrawing2.DataPoint With {.X = OUT_BreakWater.Walls(0).S(t).GetSurfaceELleftX, .Y = BWproperties.TOP_EL}
-                                                    Dim orpt As New GraphDrawing2.DataPoint With {.X = OUT_BreakWater.Walls(0).S(t).RightSurface(0).X, .Y = BWproperties.TOP_EL}
+                                                    Dim flpt As New GraphDrawing2.DataPoint With {.X = OUT_BreakWater.Walls(0).Stages(t).GetSurfaceELleftX, .Y = BWproperties.TOP_EL}
+                                                    Dim orpt As New GraphDrawing2.DataPoint With {.X = OUT_BreakWater.Walls(0).Stages(t).RightSurface(0).X, .Y = BWproperties.TOP_EL}
 
                                                     For Each azz In zones
                                                         For j = azz.Points.Count - 3 To 0 Step -1
@@ -479,7 +479,7 @@ Partial Module SummaryTableBuilder
 
                     If extendGradesList IsNot Nothing Then
                         Dim ExtendbnkLine As Double = 0
-                        Dim ExtendbnkLinePosition As Double = OUT_BreakWater.Walls(0).S(1).RightSurface(0).X
+                        Dim ExtendbnkLinePosition As Double = OUT_BreakWater.Walls(0).Stages(1).RightSurface(0).X
                         Dim Findindx As Integer = 0
                         If GeometryHelpers.Find_VALatX(extendGradesList, ExtendbnkLinePosition, ExtendbnkLine, Findindx) Then
                             For i = extendGradesList.Count - 1 To 0 Step -1
@@ -497,14 +497,14 @@ Partial Module SummaryTableBuilder
                             Next
                         End If
 
-                        GraphDrawing2.DpointListCopyToArray(extendGradesList, OUT_BreakWater.Walls(0).S(0).RightSurface)
+                        GraphDrawing2.DpointListCopyToArray(extendGradesList, OUT_BreakWater.Walls(0).Stages(0).RightSurface)
 
                     End If
 
                     If extendGrades IsNot Nothing Then
-                        Dim indx As Integer = OUT_BreakWater.Walls(0).S(0).LeftSurface.GetUpperBound(0)
+                        Dim indx As Integer = OUT_BreakWater.Walls(0).Stages(0).LeftSurface.GetUpperBound(0)
 
-                        OUT_BreakWater.Walls(0).S(0).LeftSurface(indx).Y = extendGrades(extendGrades.GetUpperBound(0)).Y
+                        OUT_BreakWater.Walls(0).Stages(0).LeftSurface(indx).Y = extendGrades(extendGrades.GetUpperBound(0)).Y
                     End If
 
                 End If
@@ -519,11 +519,11 @@ Partial Module SummaryTableBuilder
                     offset = 30
                 End If
 
-                Dim indx As Integer = OUT_BreakWater.Walls(0).S(lastStageIndx).LeftSurface.GetUpperBound(0) - 1
-                Dim ptL As GraphDrawing2.DataPoint = OUT_BreakWater.Walls(0).S(lastStageIndx).LeftSurface(indx)
+                Dim indx As Integer = OUT_BreakWater.Walls(0).Stages(lastStageIndx).LeftSurface.GetUpperBound(0) - 1
+                Dim ptL As GraphDrawing2.DataPoint = OUT_BreakWater.Walls(0).Stages(lastStageIndx).LeftSurface(indx)
                 ptL.X += offset
 
-                Dim ptR As GraphDrawing2.DataPoint = OUT_BreakWater.Walls(0).S(lastStageIndx).RightSurface(1)
+                Dim ptR As GraphDrawing2.DataPoint = OUT_BreakWater.Walls(0).Stages(lastStageIndx).RightSurface(1)
                 ptR.X += -offset
 
                 Select Case BWproperties.SurchargeType
@@ -553,7 +553,7 @@ Partial Module SummaryTableBuilder
             If Not BWproperties.UseRTwall Then
                 OUT_BreakWater.Walls(0).MyWall.L = 10.0#
                 OUT_BreakWater.Walls(0).MyWall.Top = BWproperties.TOP_EL
-                For Each stg As StageListHelpers.StageSettings In OUT_BreakWater.Walls(0).S
+                For Each stg As StageListHelpers.StageSettings In OUT_BreakWater.Walls(0).Stages
                     stg.WallTopActive = BWproperties.TOP_EL
                     stg.WallBottomActive = BWproperties.TOP_EL - 10.0#
                     stg.fa = True

@@ -331,39 +331,39 @@ Partial Friend Module SummaryTableBuilder
                     crestwidth = Me.Walls(0).MyWall.Top - sm.cb(Me.Walls(0).MyWall.MyRT_WallIndex).H
                 End If
 
-                If Me.Walls(0).S(0).LeftSurface.GetUpperBound(0) > BinaryResources.GetInt(3) Then
-                    Dim j As Integer = Me.Walls(0).S(0).LeftSurface.GetUpperBound(0)
-                    If Me.Walls(0).S(0).LeftSurface(j).X = Me.Walls(0).S(0).LeftSurface(j - 1).X Then
-                        ReDim Preserve Me.Walls(0).S(0).LeftSurface(j - 1)
+                If Me.Walls(0).Stages(0).LeftSurface.GetUpperBound(0) > BinaryResources.GetInt(3) Then
+                    Dim j As Integer = Me.Walls(0).Stages(0).LeftSurface.GetUpperBound(0)
+                    If Me.Walls(0).Stages(0).LeftSurface(j).X = Me.Walls(0).Stages(0).LeftSurface(j - 1).X Then
+                        ReDim Preserve Me.Walls(0).Stages(0).LeftSurface(j - 1)
                     End If
                 End If
-                If Me.Walls(0).S(0).RightSurface.GetUpperBound(0) > BinaryResources.GetInt(3) Then
-                    Dim jk As Integer = Me.Walls(0).S(0).RightSurface.GetUpperBound(0)
-                    jk = Me.Walls(0).S(0).RightSurface.GetUpperBound(0)
-                    If Me.Walls(0).S(0).RightSurface(jk).X <= Me.Walls(0).S(0).RightSurface(jk - 1).X Then
-                        ReDim Preserve Me.Walls(0).S(0).RightSurface(jk - 1)
+                If Me.Walls(0).Stages(0).RightSurface.GetUpperBound(0) > BinaryResources.GetInt(3) Then
+                    Dim jk As Integer = Me.Walls(0).Stages(0).RightSurface.GetUpperBound(0)
+                    jk = Me.Walls(0).Stages(0).RightSurface.GetUpperBound(0)
+                    If Me.Walls(0).Stages(0).RightSurface(jk).X <= Me.Walls(0).Stages(0).RightSurface(jk - 1).X Then
+                        ReDim Preserve Me.Walls(0).Stages(0).RightSurface(jk - 1)
                     End If
 
-                    jk = Me.Walls(0).S(0).RightSurface.GetUpperBound(0)
-                    If Me.Walls(0).S(0).RightSurface(jk).X <= Me.Walls(0).S(0).RightSurface(jk - 1).X Then
-                        ReDim Preserve Me.Walls(0).S(0).RightSurface(jk - 1)
+                    jk = Me.Walls(0).Stages(0).RightSurface.GetUpperBound(0)
+                    If Me.Walls(0).Stages(0).RightSurface(jk).X <= Me.Walls(0).Stages(0).RightSurface(jk - 1).X Then
+                        ReDim Preserve Me.Walls(0).Stages(0).RightSurface(jk - 1)
                     End If
                 End If
-                If Me.Walls(0).S(LastPileIndex).LeftSurface.GetUpperBound(0) > BinaryResources.GetInt(3) Then
-                    Dim j As Integer = Me.Walls(0).S(LastPileIndex).LeftSurface.GetUpperBound(0)
-                    If Me.Walls(0).S(LastPileIndex).LeftSurface(j).X = Me.Walls(0).S(LastPileIndex).LeftSurface(j - 1).X Then
-                        ReDim Preserve Me.Walls(0).S(LastPileIndex).LeftSurface(j - 1)
+                If Me.Walls(0).Stages(LastPileIndex).LeftSurface.GetUpperBound(0) > BinaryResources.GetInt(3) Then
+                    Dim j As Integer = Me.Walls(0).Stages(LastPileIndex).LeftSurface.GetUpperBound(0)
+                    If Me.Walls(0).Stages(LastPileIndex).LeftSurface(j).X = Me.Walls(0).Stages(LastPileIndex).LeftSurface(j - 1).X Then
+                        ReDim Preserve Me.Walls(0).Stages(LastPileIndex).LeftSurface(j - 1)
                     End If
                 End If
 
-                If Me.Walls(0).S(LastPileIndex).RightSurface.GetUpperBound(0) > BinaryResources.GetInt(3) Then
-                    Dim jk As Integer = Me.Walls(0).S(LastPileIndex).RightSurface.GetUpperBound(0)
-                    If Me.Walls(0).S(LastPileIndex).RightSurface(jk).X = Me.Walls(0).S(LastPileIndex).RightSurface(jk - 1).X Then
-                        ReDim Preserve Me.Walls(0).S(LastPileIndex).RightSurface(jk - 1)
+                If Me.Walls(0).Stages(LastPileIndex).RightSurface.GetUpperBound(0) > BinaryResources.GetInt(3) Then
+                    Dim jk As Integer = Me.Walls(0).Stages(LastPileIndex).RightSurface.GetUpperBound(0)
+                    If Me.Walls(0).Stages(LastPileIndex).RightSurface(jk).X = Me.Walls(0).Stages(LastPileIndex).RightSurface(jk - 1).X Then
+                        ReDim Preserve Me.Walls(0).Stages(LastPileIndex).RightSurface(jk - 1)
                     End If
-                    jk = Me.Walls(0).S(LastPileIndex).RightSurface.GetUpperBound(0)
-                    If Me.Walls(0).S(LastPileIndex).RightSurface(jk).X <= Me.Walls(0).S(LastPileIndex).RightSurface(jk - 1).X Then
-                        ReDim Preserve Me.Walls(0).S(LastPileIndex).RightSurface(jk - 1)
+                    jk = Me.Walls(0).Stages(LastPileIndex).RightSurface.GetUpperBound(0)
+                    If Me.Walls(0).Stages(LastPileIndex).RightSurface(jk).X <= Me.Walls(0).Stages(LastPileIndex).RightSurface(jk - 1).X Then
+                        ReDim Preserve Me.Walls(0).Stages(LastPileIndex).RightSurface(jk - 1)
                     End If
                 End If
                 'This allows up to round off all the coordinates
@@ -378,9 +378,9 @@ Partial Friend Module SummaryTableBuilder
                 End If
                 fullListSoilzones.AddRange(ListSoilsZones)
                 'we round the coordinates of X and Y. this does not apply to beinitationds
-                Me.Walls(0).S(0).RoundCoordinates(BinaryResources.GetInt(2))
-                Me.Walls(0).S(LastPileIndex).RoundCoordinates(BinaryResources.GetInt(2))
-                Dim Mybackfilllist As List(Of SoilModel.SoilZone) = CreateBackfillZones(Me.Walls(0).S(0), Me.Walls(0).S(LastPileIndex), LastPileIndex,
+                Me.Walls(0).Stages(0).RoundCoordinates(BinaryResources.GetInt(2))
+                Me.Walls(0).Stages(LastPileIndex).RoundCoordinates(BinaryResources.GetInt(2))
+                Dim Mybackfilllist As List(Of SoilModel.SoilZone) = CreateBackfillZones(Me.Walls(0).Stages(0), Me.Walls(0).Stages(LastPileIndex), LastPileIndex,
                             soil_index_in_bwsoil, SoilIndexCore, fullListSoilzones, bw.UseRTwall, ProjectInfo, TextDecoder.Decode("", 59198), crestwidth, BinaryResources.GetDouble(16))
                 If Mybackfilllist IsNot Nothing Then ListSoilsZones.AddRange(Mybackfilllist)
             End If

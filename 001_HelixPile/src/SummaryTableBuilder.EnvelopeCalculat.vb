@@ -120,12 +120,12 @@ Partial Module SummaryTableBuilder
                             If Cosa > 0.1 Then
                                 Xa = DS.MyWall(DS.Supports2(i).WallIndex).X
                             Else
-                                Xa = DS.Walls(DS.Supports2(i).WallIndex).S(pIndex).RightSurface(0).X
+                                Xa = DS.Walls(DS.Supports2(i).WallIndex).Stages(pIndex).RightSurface(0).X
                             End If
                             If DS.UseRightWall Then
                                 If DS.Supports2(i).WallIndexEnd >= 0 And DS.Supports2(i).WallIndex <> DS.Supports2(i).WallIndexEnd Then
                                     If DS.Supports2(i).WallIndexEnd = 0 Then
-                                        Xb = DS.Walls(0).S(pIndex).RightSurface(0).X
+                                        Xb = DS.Walls(0).Stages(pIndex).RightSurface(0).X
                                     End If
                                     If DS.Supports2(i).WallIndexEnd = 1 Then
                                         Xb = DS.Walls(1).MyWall.X
@@ -168,13 +168,13 @@ Partial Module SummaryTableBuilder
                                 If Cosa > 0.1 Then
                                     Xa = DS.MyWall(DS.Supports2(i1).WallIndex).X
                                 Else
-                                    If DS.Supports2(i1).WallIndex = 0 Then Xa = DS.Walls(0).S(pIndex).RightSurface(0).X
-                                    If DS.Supports2(i1).WallIndex = 1 Then Xa = DS.Walls(1).S(pIndex).RightSurface(0).X
+                                    If DS.Supports2(i1).WallIndex = 0 Then Xa = DS.Walls(0).Stages(pIndex).RightSurface(0).X
+                                    If DS.Supports2(i1).WallIndex = 1 Then Xa = DS.Walls(1).Stages(pIndex).RightSurface(0).X
                                 End If
                                 If DS.UseRightWall Then
                                     If DS.Supports2(i1).WallIndexEnd >= 0 And DS.Supports2(i1).WallIndex <> DS.Supports2(i1).WallIndexEnd Then
                                         If DS.Supports2(i1).WallIndexEnd = 0 Then
-                                            Xb = DS.Walls(0).S(pIndex).RightSurface(0).X
+                                            Xb = DS.Walls(0).Stages(pIndex).RightSurface(0).X
                                         End If
                                         If DS.Supports2(i1).WallIndexEnd = 1 Then
                                             Xb = DS.Walls(1).MyWall.X
@@ -202,11 +202,11 @@ Partial Module SummaryTableBuilder
         Dim i As Integer, mm As Integer
         For i = 0 To DS.GetNumberOfWalls
             Try
-                mm = Min(DS.Walls(i).MyWall.Nd, DS.Walls(i).b.RES.M.GetUpperBound(0))
-                DS.Walls(i).b.RedimPreserveEnvelopeResults(mm)
+                mm = Min(DS.Walls(i).MyWall.Nd, DS.Walls(i).Settings.RES.M.GetUpperBound(0))
+                DS.Walls(i).Settings.RedimPreserveEnvelopeResults(mm)
                 DS.Walls(i).MyWall.Nd = mm
                 If Not ss Is Nothing Then ss.WriteMSG(MSG188 & i)
-                SoilSpringSetup.MseCalculator.Calculate_Menvelope(DS.Walls(i).b, DS, CalcEnergy, InRecover, DS.Walls(i).S, DS.GetWallSection(i, PhaseIndex), ss, i, PhaseIndex)
+                SoilSpringSetup.MseCalculator.Calculate_Menvelope(DS.Walls(i).Settings, DS, CalcEnergy, InRecover, DS.Walls(i).Stages, DS.GetWallSection(i, PhaseIndex), ss, i, PhaseIndex)
             Catch ex As Exception
 
             End Try
@@ -220,7 +220,7 @@ Partial Module SummaryTableBuilder
         End Try
         If DS.UseFE Then
             For stageIndex As Integer = 0 To DS.Nstages
-                If DS.Walls(0).S(stageIndex).ga = 2 Then
+                If DS.Walls(0).Stages(stageIndex).ga = 2 Then
                     CalculateDynamicAnalysisWallEnvelopes(DS, peq, stageIndex)
                 End If
             Next stageIndex

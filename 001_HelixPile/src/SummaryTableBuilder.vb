@@ -40,7 +40,7 @@ Partial Module SummaryTableBuilder
 
             If _SD.UseSprings Then
                 For k = 1 To x
-                    If _SD.Walls(1).S(k).SpringIsCalculated = False Then
+                    If _SD.Walls(1).Stages(k).SpringIsCalculated = False Then
                         counter = 2
                         GoTo smrfin
                     End If
@@ -50,7 +50,7 @@ Partial Module SummaryTableBuilder
             If _SD.UseConventional Then
                 For k = 1 To x
                     For j = 1 To _SD.GetNumberOfWalls()
-                        If _SD.Walls(j).S(k).IsCalculated = False Then
+                        If _SD.Walls(j).Stages(k).IsCalculated = False Then
                             counter = 2
                             GoTo smrfin
                         End If
@@ -61,7 +61,7 @@ Partial Module SummaryTableBuilder
 
             If _SD.UseFE Then
                 For k = 1 To x
-                    If _SD.Walls(1).S(k).e = False Then
+                    If _SD.Walls(1).Stages(k).e = False Then
                         counter = 2
                         GoTo smrfin
                     End If
@@ -72,43 +72,43 @@ Partial Module SummaryTableBuilder
             If _SD.DoNotPerformStructuralDesign = False Then
                 For y = 1 To _SD.GetNumberOfWalls()
 
-                    If _SD.Walls(y).b.RES.bv >= Epsilon Then
+                    If _SD.Walls(y).Settings.RES.bv >= Epsilon Then
                         counter = 3
                         GoTo smrfin
                     End If
-                    If _SD.Walls(y).b.RES.bx >= Epsilon Then
+                    If _SD.Walls(y).Settings.RES.bx >= Epsilon Then
                         counter = 3
                         GoTo smrfin
                     End If
-                    If _SD.Walls(y).b.RES.bw >= Epsilon Then
+                    If _SD.Walls(y).Settings.RES.bw >= Epsilon Then
                         counter = 3
                         GoTo smrfin
                     End If
 
-                    If _SD.Walls(y).b.RES.l Then
-                        If _SD.Walls(y).b.RES.p > Epsilon Then
+                    If _SD.Walls(y).Settings.RES.l Then
+                        If _SD.Walls(y).Settings.RES.p > Epsilon Then
                             If counter = 0 Then counter = 15
                             counter = Min(counter, 15)
                         End If
-                        If _SD.Walls(y).b.RES.r > Epsilon Then
+                        If _SD.Walls(y).Settings.RES.r > Epsilon Then
                             If counter = 0 Then counter = 15
                             counter = Min(counter, 15)
                         End If
                     End If
 
-                    If _SD.Walls(y).b.RES.bi Then
-                        If _SD.Walls(y).b.RES.bq = True And _SD.Walls(y).b.RES.bp < Epsilon Then
+                    If _SD.Walls(y).Settings.RES.bi Then
+                        If _SD.Walls(y).Settings.RES.bq = True And _SD.Walls(y).Settings.RES.bp < Epsilon Then
                             counter = 3
                             GoTo smrfin
                         End If
-                        If _SD.Walls(y).b.RES.bo = True Then
-                            If _SD.Walls(y).b.RES.bm > Epsilon Then
+                        If _SD.Walls(y).Settings.RES.bo = True Then
+                            If _SD.Walls(y).Settings.RES.bm > Epsilon Then
                                 counter = 3
                                 GoTo smrfin
                             End If
                         End If
-                        If _SD.Walls(y).b.RES.bj = True Then
-                            If _SD.Walls(y).b.RES.bk > Epsilon Then
+                        If _SD.Walls(y).Settings.RES.bj = True Then
+                            If _SD.Walls(y).Settings.RES.bk > Epsilon Then
                                 counter = 3
                                 GoTo smrfin
                             End If
@@ -215,52 +215,52 @@ smr1:
                         End If
                         If ntest = False Then
 
-                            If _SD.Walls(j).S(k).Use_FS_Embed Then
-                                If _SD.Walls(j).S(k).bt <= Epsilon Then
+                            If _SD.Walls(j).Stages(k).Use_FS_Embed Then
+                                If _SD.Walls(j).Stages(k).bt <= Epsilon Then
                                     counter = 3
                                     GoTo smrfin
                                 End If
-                                If _SD.Walls(j).S(k).ci.FS_toe_Length.a Then
-                                    If _SD.Walls(j).S(k).bt < _SD.Walls(j).S(k).ci.FS_toe_Length.b Then
+                                If _SD.Walls(j).Stages(k).ci.FS_toe_Length.a Then
+                                    If _SD.Walls(j).Stages(k).bt < _SD.Walls(j).Stages(k).ci.FS_toe_Length.b Then
                                         counter = 3
                                         GoTo smrfin
                                     End If
                                 End If
                             End If
-                            If _SD.Walls(j).S(k).Use_FS_ROT Then
-                                If _SD.Walls(j).S(k).bn <= Epsilon Then
+                            If _SD.Walls(j).Stages(k).Use_FS_ROT Then
+                                If _SD.Walls(j).Stages(k).bn <= Epsilon Then
                                     counter = 3
                                     GoTo smrfin
                                 End If
-                                If _SD.Walls(j).S(k).ci.FS_toe_Rotation.a Then
-                                    If _SD.Walls(j).S(k).bn < _SD.Walls(j).S(k).ci.FS_toe_Rotation.b Then
-                                        counter = 3
-                                        GoTo smrfin
-                                    End If
-                                End If
-                            End If
-
-
-                            If _SD.Walls(j).S(k).ay Then
-                                If _SD.Walls(j).S(k).bx <= Epsilon Then
-                                    counter = 3
-                                    GoTo smrfin
-                                End If
-                                If _SD.Walls(j).S(k).ci.FS_toe_Circular.a Then
-                                    If _SD.Walls(j).S(k).bx < _SD.Walls(j).S(k).ci.FS_toe_Circular.b Then
+                                If _SD.Walls(j).Stages(k).ci.FS_toe_Rotation.a Then
+                                    If _SD.Walls(j).Stages(k).bn < _SD.Walls(j).Stages(k).ci.FS_toe_Rotation.b Then
                                         counter = 3
                                         GoTo smrfin
                                     End If
                                 End If
                             End If
 
-                            If _SD.Walls(j).S(k).Use_FS_PAS Then
-                                If _SD.Walls(j).S(k).bq <= Epsilon Then
+
+                            If _SD.Walls(j).Stages(k).ay Then
+                                If _SD.Walls(j).Stages(k).bx <= Epsilon Then
                                     counter = 3
                                     GoTo smrfin
                                 End If
-                                If _SD.Walls(j).S(k).ci.FS_toe_Passive.a Then
-                                    If _SD.Walls(j).S(k).bq < _SD.Walls(j).S(k).ci.FS_toe_Passive.b Then
+                                If _SD.Walls(j).Stages(k).ci.FS_toe_Circular.a Then
+                                    If _SD.Walls(j).Stages(k).bx < _SD.Walls(j).Stages(k).ci.FS_toe_Circular.b Then
+                                        counter = 3
+                                        GoTo smrfin
+                                    End If
+                                End If
+                            End If
+
+                            If _SD.Walls(j).Stages(k).Use_FS_PAS Then
+                                If _SD.Walls(j).Stages(k).bq <= Epsilon Then
+                                    counter = 3
+                                    GoTo smrfin
+                                End If
+                                If _SD.Walls(j).Stages(k).ci.FS_toe_Passive.a Then
+                                    If _SD.Walls(j).Stages(k).bq < _SD.Walls(j).Stages(k).ci.FS_toe_Passive.b Then
                                         counter = 3
                                         GoTo smrfin
                                     End If
@@ -273,7 +273,7 @@ smr1:
 
             If _SD.UseSprings Then
                 For k = 1 To x
-                    If _SD.Walls(1).S(k).bu <= Epsilon Then
+                    If _SD.Walls(1).Stages(k).bu <= Epsilon Then
                         counter = 3
                         GoTo smrfin
                     End If
@@ -284,42 +284,42 @@ smr1:
 
             For k = 1 To x
                 For j = 1 To _SD.GetNumberOfWalls()
-                    If _SD.Walls(j).S(k).cx = True And _SD.Walls(j).S(k).Calculate_BasalFS Then
+                    If _SD.Walls(j).Stages(k).cx = True And _SD.Walls(j).Stages(k).Calculate_BasalFS Then
 
-                        If _SD.Walls(j).S(k).FS_BasalStability <= Epsilon = True And _SD.Walls(j).S(k).FS_BasalStability > 0.00001 Then
+                        If _SD.Walls(j).Stages(k).FS_BasalStability <= Epsilon = True And _SD.Walls(j).Stages(k).FS_BasalStability > 0.00001 Then
                             counter = 3
                             GoTo smrfin
                         End If
 
-                        If _SD.Walls(j).S(k).ci.FS_Basal.a = True Then
-                            If _SD.Walls(j).S(k).FS_BasalStability > 0.00001 Then
-                                If _SD.Walls(j).S(k).FS_BasalStability < _SD.Walls(j).S(k).ci.FS_Basal.b Then
+                        If _SD.Walls(j).Stages(k).ci.FS_Basal.a = True Then
+                            If _SD.Walls(j).Stages(k).FS_BasalStability > 0.00001 Then
+                                If _SD.Walls(j).Stages(k).FS_BasalStability < _SD.Walls(j).Stages(k).ci.FS_Basal.b Then
                                     counter = 3
                                     GoTo smrfin
                                 End If
                             End If
                         End If
-                        If _SD.Walls(j).S(k).cy.Count > 1 Then
-                            For y = 0 To _SD.Walls(j).S(k).cy.Count - 1
+                        If _SD.Walls(j).Stages(k).cy.Count > 1 Then
+                            For y = 0 To _SD.Walls(j).Stages(k).cy.Count - 1
                                 min_check = Epsilon
-                                Dim testval As Double = _SD.Walls(j).S(k).cy(y).b
+                                Dim testval As Double = _SD.Walls(j).Stages(k).cy(y).b
                                 If testval > Epsilon Then
-                                    Select Case _SD.Walls(j).S(k).cy(y).nvh
+                                    Select Case _SD.Walls(j).Stages(k).cy(y).nvh
                                         Case enu_BasalFSMethod.Bishop
-                                            If _SD.Walls(j).S(k).ci.FS_Basal.a Then
-                                                min_check = _SD.Walls(j).S(k).ci.FS_Basal.b
+                                            If _SD.Walls(j).Stages(k).ci.FS_Basal.a Then
+                                                min_check = _SD.Walls(j).Stages(k).ci.FS_Basal.b
                                             End If
                                         Case enu_BasalFSMethod.Circular
-                                            If _SD.Walls(j).S(k).ci.FS_Basal_Circular.a Then
-                                                min_check = _SD.Walls(j).S(k).ci.FS_Basal_Circular.b
+                                            If _SD.Walls(j).Stages(k).ci.FS_Basal_Circular.a Then
+                                                min_check = _SD.Walls(j).Stages(k).ci.FS_Basal_Circular.b
                                             End If
                                         Case enu_BasalFSMethod.Prandtl
-                                            If _SD.Walls(j).S(k).ci.FS_Basal_Prandtl.a Then
-                                                min_check = _SD.Walls(j).S(k).ci.FS_Basal_Prandtl.b
+                                            If _SD.Walls(j).Stages(k).ci.FS_Basal_Prandtl.a Then
+                                                min_check = _SD.Walls(j).Stages(k).ci.FS_Basal_Prandtl.b
                                             End If
                                         Case enu_BasalFSMethod.PrandtlCN
-                                            If _SD.Walls(j).S(k).ci.FS_Basal_PrandtlCN.a Then
-                                                min_check = _SD.Walls(j).S(k).ci.FS_Basal_PrandtlCN.b
+                                            If _SD.Walls(j).Stages(k).ci.FS_Basal_PrandtlCN.a Then
+                                                min_check = _SD.Walls(j).Stages(k).ci.FS_Basal_PrandtlCN.b
                                             End If
                                     End Select
                                     If min_check > Epsilon Then
@@ -337,11 +337,11 @@ smr1:
 
 
             For k = 1 To x
-                If _SD.Walls(1).S(k).co And _SD.Walls(1).S(k).g = True Then
+                If _SD.Walls(1).Stages(k).co And _SD.Walls(1).Stages(k).g = True Then
                     min_check = Epsilon
-                    If _SD.Walls(1).S(k).FSslopeMinSuggested > Epsilon Then min_check = _SD.Walls(1).S(k).FSslopeMinSuggested
+                    If _SD.Walls(1).Stages(k).FSslopeMinSuggested > Epsilon Then min_check = _SD.Walls(1).Stages(k).FSslopeMinSuggested
 
-                    If _SD.Walls(1).S(k).cs.onl < min_check Then
+                    If _SD.Walls(1).Stages(k).cs.onl < min_check Then
                         counter = 3
                         GoTo smrfin
                     End If
@@ -434,14 +434,14 @@ NextSection:
             For i = 1 To CountryLookup.DesignSections(iDS).Stages.Count - 1
                 CountryLookup.DesignSections(iDS).Stages(i).UseMultipleCodes = dEntireSection
                 If dEntireSection = True Then
-                    CountryLookup.DesignSections(iDS).Walls(1).S(i).SoilCode_Use = True
+                    CountryLookup.DesignSections(iDS).Walls(1).Stages(i).SoilCode_Use = True
                 End If
             Next
             For i = iStart To iEnd
-                CountryLookup.DesignSections(iDS).Walls(1).S(i).SoilCode_Use = doEntireIndex
+                CountryLookup.DesignSections(iDS).Walls(1).Stages(i).SoilCode_Use = doEntireIndex
                 If doEntireIndex = True Then
-                    CountryLookup.DesignSections(iDS).Walls(1).S(i).SoilCode_Index = Index
-                    CountryLookup.DesignSections(iDS).Walls(1).S(i).SoilCode_Case = iCase
+                    CountryLookup.DesignSections(iDS).Walls(1).Stages(i).SoilCode_Index = Index
+                    CountryLookup.DesignSections(iDS).Walls(1).Stages(i).SoilCode_Case = iCase
                 End If
 
             Next

@@ -39,7 +39,7 @@ Partial Module SupportDrawingModule
                     g.DrawRectangle(p, colw, roww, w, altint)
                     Dim st As String = ""
                     If soilslist(boring.Layers(s).a).SoilType = BinaryResources.GetInt(0) Then
-                        Select Case Pr.Walls(BinaryResources.GetInt(1)).S(analysismode).UndrainedAnalysis
+                        Select Case Pr.Walls(BinaryResources.GetInt(1)).Stages(analysismode).UndrainedAnalysis
                             Case 0
                                 st = TextDecoder.Decode("", 58780)
                             Case 1
@@ -61,7 +61,7 @@ Partial Module SupportDrawingModule
                         Dim FR As Double = Math.Round(soilslist(boring.Layers(s).a).FrictionAngle, BinaryResources.GetInt(3))
                         st = TextDecoder.Decode("", 60258)
                         If soilslist(boring.Layers(s).a).SoilType = BinaryResources.GetInt(0) Then
-                            Select Case Pr.Walls(BinaryResources.GetInt(1)).S(analysismode).UndrainedAnalysis
+                            Select Case Pr.Walls(BinaryResources.GetInt(1)).Stages(analysismode).UndrainedAnalysis
                                 Case 0
                                     st = TextDecoder.Decode("", 57818)
                                     c = soilslist(boring.Layers(s).a).Cohesion

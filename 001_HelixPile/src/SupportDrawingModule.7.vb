@@ -72,7 +72,7 @@ Partial Module SupportDrawingModule
                     sDrainage(i) = ""
                     Dim SuFlag As String = ""
                     If theLayers(BoringSection.Layers(i).LayerIndex).SoilType = BinaryResources.GetInt(0) Then
-                        Select Case plListIn.Walls(BinaryResources.GetInt(1)).S(StageNo).UndrainedAnalysis
+                        Select Case plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis
                             Case 0
                                 ps = TextDecoder.Decode("", 60113)
                                 curCu = theLayers(BoringSection.Layers(i).LayerIndex).Cohesion
@@ -115,7 +115,7 @@ Partial Module SupportDrawingModule
                     If curCu > BinaryResources.GetDouble(8) Then
                         scu(i) = ps & Math.Round(curCu, BoringTableSigDigits) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.StressUnit
                         If Not UseSpringsFlag AndAlso (theLayers(BoringSection.Layers(i).LayerIndex).SoilType = BinaryResources.GetInt(0) And ps.StartsWith(TextDecoder.Decode("", 61104))) Then
-                            If plListIn.Walls(BinaryResources.GetInt(1)).S(StageNo).UndrainedAnalysis <> BinaryResources.GetInt(2) Then
+                            If plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis <> BinaryResources.GetInt(2) Then
                                 If theLayers(BoringSection.Layers(i).LayerIndex).UseClaySVEslope Then
                                     curCu = theLayers(BoringSection.Layers(i).LayerIndex).SuStart
                                     scu(i) = ps & Math.Round(curCu, BoringTableSigDigits) & plListIn.ProjectInfo.StressUnit & TextDecoder.Decode("", 57602) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).fClaySVEslope, BinaryResources.GetInt(2)) & GeometryHelpers.ConfigTextFour & TextDecoder.Decode("", 58523) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).UndrainedShearStrength, BoringTableSigDigits) & plListIn.ProjectInfo.StressUnit
@@ -183,17 +183,17 @@ Partial Module SupportDrawingModule
 
                         'Finally, display stiffness if control an elastoplastic spring was chosen
                         If plListIn.UseSprings And plListIn.ControlESP Then
-                            If (plListIn.Walls(BinaryResources.GetInt(1)).S(StageNo).UndrainedAnalysis < BinaryResources.GetInt(0)) = CBool(BinaryResources.GetInt(1)) And theLayers(BoringSection.Layers(i).LayerIndex).SoilType = BinaryResources.GetInt(0) Then
+                            If (plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis < BinaryResources.GetInt(0)) = CBool(BinaryResources.GetInt(1)) And theLayers(BoringSection.Layers(i).LayerIndex).SoilType = BinaryResources.GetInt(0) Then
                                 If theLayers(BoringSection.Layers(i).LayerIndex).SimpleClayType = 0 Then
-                                    If plListIn.Walls(BinaryResources.GetInt(1)).S(StageNo).UndrainedAnalysis = BinaryResources.GetInt(0) Then
+                                    If plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis = BinaryResources.GetInt(0) Then
                                         sMat(i) = TextDecoder.Decode("", 59202) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).Eu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit
-                                    ElseIf plListIn.Walls(BinaryResources.GetInt(1)).S(StageNo).UndrainedAnalysis = BinaryResources.GetInt(3) And theLayers(BoringSection.Layers(i).LayerIndex).IsUndrained Then
+                                    ElseIf plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis = BinaryResources.GetInt(3) And theLayers(BoringSection.Layers(i).LayerIndex).IsUndrained Then
                                         sMat(i) = TextDecoder.Decode("", 59202) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).Eu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit
                                     End If
                                 ElseIf theLayers(BoringSection.Layers(i).LayerIndex).SimpleClayType = BinaryResources.GetInt(0) Then
-                                    If plListIn.Walls(BinaryResources.GetInt(1)).S(StageNo).UndrainedAnalysis = BinaryResources.GetInt(0) Then
+                                    If plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis = BinaryResources.GetInt(0) Then
                                         sMat(i) = TextDecoder.Decode("", 58308) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).Kwu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.SubgradeUnit & TextDecoder.Decode("", 57528) & plListIn.ProjectInfo.LengthUnit & TextDecoder.Decode("", 61729)
-                                    ElseIf plListIn.Walls(BinaryResources.GetInt(1)).S(StageNo).UndrainedAnalysis = BinaryResources.GetInt(3) And theLayers(BoringSection.Layers(i).LayerIndex).IsUndrained Then
+                                    ElseIf plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis = BinaryResources.GetInt(3) And theLayers(BoringSection.Layers(i).LayerIndex).IsUndrained Then
                                         sMat(i) = TextDecoder.Decode("", 58308) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).Kwu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.SubgradeUnit & TextDecoder.Decode("", 57528) & plListIn.ProjectInfo.LengthUnit & TextDecoder.Decode("", 61729)
                                     End If
                                 End If

@@ -1483,7 +1483,7 @@ Module SurchargeCalculations
                                              , ByRef gi As CountryLookup.ProjectModel)
 
         'Note this only applies to surfaces that are horizontal
-        Dim Theta1 As Double = (90 - wv.Walls(0).S(0).STRIP_BETA) * (Math.PI / 2) / 90
+        Dim Theta1 As Double = (90 - wv.Walls(0).Stages(0).STRIP_BETA) * (Math.PI / 2) / 90
         Dim Side As Double = 1
         Dim XXC, COSTheta, YCOS, YSin As Double
 

@@ -463,19 +463,19 @@ Partial Module SurfaceCalculations
         Dim iw As Integer
         If nWalls > 0 Then
             For i = 0 To nWalls
-                If x <= theProject.Walls(i).S(it).GetRightXLimit() Then
+                If x <= theProject.Walls(i).Stages(it).GetRightXLimit() Then
                     iw = i
                     Exit For
                 End If
             Next
-            If x > theProject.Walls(nWalls).S(it).GetRightXLimit() Then iw = nWalls
+            If x > theProject.Walls(nWalls).Stages(it).GetRightXLimit() Then iw = nWalls
         End If
 
         ' A wall with UseRT_Wall takes the overload that includes its section data nvl.
         If Not theProject.Walls(iw).MyWall.UseRT_Wall Then
-            Return Y_Surface(it, x, theProject.Walls(iw).S(it), theProject.Walls(iw).MyWall, ElementsX, False)
+            Return Y_Surface(it, x, theProject.Walls(iw).Stages(it), theProject.Walls(iw).MyWall, ElementsX, False)
         Else
-            Return Y_Surface(it, x, theProject.Walls(iw).S(it), theProject.Walls(iw).MyWall, theProject.Walls(iw).nvl, ElementsX)
+            Return Y_Surface(it, x, theProject.Walls(iw).Stages(it), theProject.Walls(iw).MyWall, theProject.Walls(iw).nvl, ElementsX)
         End If
     End Function
 

@@ -460,12 +460,12 @@ Partial Module SurfaceCalculations
                 ' selects the SVE_BASE overload that adds the wall-section term. The other cases
                 ' use the overload that can add surcharges.
                 If theProject.Walls(ist).MyWall.UseRT_Wall = False Then
-                    SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).S(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+                    SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
                 Else
-                    If theProject.Walls(ist).S(it).fa Then
-                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).S(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).nvl, ElementsX)
+                    If theProject.Walls(ist).Stages(it).fa Then
+                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).nvl, ElementsX)
                     Else 'must go to the end to find out where S(it).fa becomes false
-                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).S(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
                     End If
                 End If
             Catch ex As Exception
@@ -479,12 +479,12 @@ Partial Module SurfaceCalculations
             If theProject.SoilZones.Count = 0 Then
                 Try
                     If theProject.Walls(ist).MyWall.UseRT_Wall = False Then
-                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).S(it), MyBoring, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), MyBoring, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
                     Else
-                        If theProject.Walls(ist).S(it).fa Then
-                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).S(it), MyBoring, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).nvl, ElementsX)
+                        If theProject.Walls(ist).Stages(it).fa Then
+                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), MyBoring, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).nvl, ElementsX)
                         Else 'must go to the end to find out where S(it).fa becomes false
-                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).S(it), MyBoring, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), MyBoring, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
                         End If
 
 
@@ -500,13 +500,13 @@ Partial Module SurfaceCalculations
 
                 Try
                     If theProject.Walls(ist).MyWall.UseRT_Wall = False Then
-                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).S(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+                        SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
 
                     Else
-                        If theProject.Walls(ist).S(it).fa Then
-                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).S(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).nvl, ElementsX)
+                        If theProject.Walls(ist).Stages(it).fa Then
+                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, theProject.Walls(ist).nvl, ElementsX)
                         Else 'must go to the end to find out where S(it).fa becomes false
-                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).S(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
+                            SVE1 = SVE_BASE(it, x1, x2, x0, y, theProject.Walls(ist).Stages(it), Temp, theProject.Walls(ist).MyWall, bIsFreeOfWalls, bCase1, MyProfiles, theProject, bReturnHydrostatic, ElementsX)
                         End If
 
                     End If
@@ -549,7 +549,7 @@ Partial Module SurfaceCalculations
             ' For a point at or above the surface, this negative term cancels the one added after
             ' the layered sum, leaving no water load.
             If bReturnHydrostatic AndAlso x2 > mD0z Then
-                l = -(x2 - mD0z) * theProject.Walls(0).c.g * Gamav_Ds
+                l = -(x2 - mD0z) * theProject.Walls(0).GroundWater.g * Gamav_Ds
             End If
 
         ElseIf Nlayers = 1 Then
@@ -627,7 +627,7 @@ Partial Module SurfaceCalculations
         End If
 
         If bReturnHydrostatic AndAlso x2 > mD0z Then
-            l += (x2 - mD0z) * theProject.Walls(0).c.g * Gamav_Ds
+            l += (x2 - mD0z) * theProject.Walls(0).GroundWater.g * Gamav_Ds
         End If
 
         If bReturnSurcharge AndAlso theProject.Surcharges.Count <> 0 Then
@@ -764,7 +764,7 @@ Partial Module SurfaceCalculations
         End If
 
         If bReturnHydrostatic AndAlso x2 > mD0z Then
-            l += (x2 - mD0z) * theProject.Walls(0).c.g * Gamav_Ds
+            l += (x2 - mD0z) * theProject.Walls(0).GroundWater.g * Gamav_Ds
         End If
 
         'Add the RT_Wall Effect
@@ -831,7 +831,7 @@ Partial Module SurfaceCalculations
 
         ' Pore pressure at the point and the water elevation for stage it.
         Interpoldist = FlowBoundaryHelpers.Water_UatXYZ(it, theProject, x1, x2, theProject.MyWall(0).Y, theProject.ProjectInfo)
-        uk = FlowBoundaryHelpers.Water_EL(it, x1, theProject, iStage, theProject.Walls(0).S(it))
+        uk = FlowBoundaryHelpers.Water_EL(it, x1, theProject, iStage, theProject.Walls(0).Stages(it))
         ' uk fills the dry/total split level and Interpoldist the value subtracted, so the result
         ' is the layered stress minus the pore pressure. The call resolves to the overload that
         ' looks up the wall at x1.

@@ -358,8 +358,8 @@ Partial Friend Module SurfaceLineModule
             Dim AdderBotW As Integer
             Dim AdderBotR As Integer
             With MyProject
-                SG = .Walls(0).S(SP).nqu.GetUpperBound(0)
-                AdderRight = .Walls(0).S(SP).b.GetUpperBound(0)
+                SG = .Walls(0).Stages(SP).nqu.GetUpperBound(0)
+                AdderRight = .Walls(0).Stages(SP).b.GetUpperBound(0)
                 If HubExtraPoints Then
                     Adder = 1
                 End If
@@ -367,34 +367,34 @@ Partial Friend Module SurfaceLineModule
                 ReDim YCUT(SG + Adder)
                 If HubExtraPoints Then
                     XCUT(0) = .ProjectInfo.Left - 0.05 * (.ProjectInfo.Right - .ProjectInfo.Left)
-                    YCUT(0) = .Walls(0).S(SP).nqu(0).Y
+                    YCUT(0) = .Walls(0).Stages(SP).nqu(0).Y
                 End If
                 For k = Adder To SG + Adder
 
-                    XCUT(k) = .Walls(0).S(SP).nqu(k - Adder).X
-                    YCUT(k) = .Walls(0).S(SP).nqu(k - Adder).Y
+                    XCUT(k) = .Walls(0).Stages(SP).nqu(k - Adder).X
+                    YCUT(k) = .Walls(0).Stages(SP).nqu(k - Adder).Y
 
                 Next
                 ' The drops are added only when the wall is not UseRT_Wall and fa is set. Each
                 ' drop is added only where WallBottomActive lies below the neighbouring point.
                 SG = SG + Adder
                 'LEFT BOTTOM RECTA
-                If .Walls(0).MyWall.UseRT_Wall = False And .Walls(0).S(SP).fa Then
+                If .Walls(0).MyWall.UseRT_Wall = False And .Walls(0).Stages(SP).fa Then
                     'EN CASO QUE EL BOTTOM WALL SEA MENOR QUE EL SUPERFICIE Y PROFUNDA IZQUIERDA
-                    If .Walls(0).S(SP).WallBottomActive < YCUT(SG) Then
+                    If .Walls(0).Stages(SP).WallBottomActive < YCUT(SG) Then
                         'DEBEMOS AGREGAR UN PUNTO EXTRA PEGADO EN EL BOTTOM WALL
                         SG = SG + 1
                         ReDim Preserve XCUT(SG), YCUT(SG)
                         XCUT(SG) = .Walls(0).MyWall.X
-                        YCUT(SG) = .Walls(0).S(SP).WallBottomActive
+                        YCUT(SG) = .Walls(0).Stages(SP).WallBottomActive
                     End If
                     'EN CASO QUE EL BOTTOM WALL SEA MENOR QUE EL B IZQUIERDO
-                    If .Walls(0).S(SP).WallBottomActive < .Walls(0).S(SP).b(0).Y Then
+                    If .Walls(0).Stages(SP).WallBottomActive < .Walls(0).Stages(SP).b(0).Y Then
                         'DEBEMOS AGREGAR UN PUNTO EXTRA PEGADO EN EL LAYER 2 IZQUIERDO
                         SG = SG + 1
                         ReDim Preserve XCUT(SG), YCUT(SG)
-                        XCUT(SG) = .Walls(0).S(SP).b(0).X
-                        YCUT(SG) = .Walls(0).S(SP).WallBottomActive
+                        XCUT(SG) = .Walls(0).Stages(SP).b(0).X
+                        YCUT(SG) = .Walls(0).Stages(SP).WallBottomActive
                     End If
                 End If
                 'LAYER B IZQUIERDO*******************************************************************************
@@ -407,32 +407,32 @@ Partial Friend Module SurfaceLineModule
                 For k = 0 To AdderRight
 
                     j = AdderBotW + k
-                    XCUT(j) = .Walls(0).S(SP).b(k).X
-                    YCUT(j) = .Walls(0).S(SP).b(k).Y
+                    XCUT(j) = .Walls(0).Stages(SP).b(k).X
+                    YCUT(j) = .Walls(0).Stages(SP).b(k).Y
 
                 Next
                 'FINISH LEFT BOTTOM RECTA*******************************************************************************
                 If .UseRightWall Then
                     ' Wall 1's first drop is compared with the last b point of wall 0, which was
                     ' just appended. That drop reuses that point's X, so the edge is vertical.
-                    AdderBotR = .Walls(1).S(SP).b.GetUpperBound(0)
+                    AdderBotR = .Walls(1).Stages(SP).b.GetUpperBound(0)
                     'RT BOTTOM RECTA
-                    If .Walls(1).MyWall.UseRT_Wall = False And .Walls(1).S(SP).fa Then
+                    If .Walls(1).MyWall.UseRT_Wall = False And .Walls(1).Stages(SP).fa Then
                         'EN CASO QUE EL BOTTOM WALL SEA MENOR QUE EL B DERECHO
-                        If .Walls(1).S(SP).WallBottomActive < .Walls(0).S(SP).b(AdderRight).Y Then
+                        If .Walls(1).Stages(SP).WallBottomActive < .Walls(0).Stages(SP).b(AdderRight).Y Then
                             'DEBEMOS AGREGAR UN PUNTO EXTRA PEGADO EN EL LAYER 2 DERECHO
                             SG = SG + 1
                             ReDim Preserve XCUT(SG), YCUT(SG)
                             XCUT(SG) = XCUT(SG - 1)
-                            YCUT(SG) = .Walls(1).S(SP).WallBottomActive
+                            YCUT(SG) = .Walls(1).Stages(SP).WallBottomActive
                         End If
                         'EN CASO QUE EL BOTTOM WALL SEA MENOR QUE EL B DERECHO
-                        If .Walls(1).S(SP).WallBottomActive < .Walls(1).S(SP).b(0).Y Then
+                        If .Walls(1).Stages(SP).WallBottomActive < .Walls(1).Stages(SP).b(0).Y Then
                             'DEBEMOS AGREGAR UN PUNTO EXTRA PEGADO EN EL LAYER 1 DERECHO
                             SG = SG + 1
                             ReDim Preserve XCUT(SG), YCUT(SG)
-                            XCUT(SG) = .Walls(1).S(SP).b(0).X
-                            YCUT(SG) = .Walls(1).S(SP).WallBottomActive
+                            XCUT(SG) = .Walls(1).Stages(SP).b(0).X
+                            YCUT(SG) = .Walls(1).Stages(SP).WallBottomActive
                         End If
                     End If
                     'LAYER B DERECHO*******************************************************************************
@@ -442,8 +442,8 @@ Partial Friend Module SurfaceLineModule
                     For k = 0 To AdderBotR
 
                         j = AdderBotW + k
-                        XCUT(j) = .Walls(1).S(SP).b(k).X
-                        YCUT(j) = .Walls(1).S(SP).b(k).Y
+                        XCUT(j) = .Walls(1).Stages(SP).b(k).X
+                        YCUT(j) = .Walls(1).Stages(SP).b(k).Y
 
                     Next
                 End If

@@ -243,7 +243,7 @@ Partial Friend Module BasalFootingCalculator
         Try
             As_M = 1
 
-            Ks2P = STORER_EquivalentStrutStiffness(iPh, CI, vPej.Corners, CM, pRAPTPW.ProjectInfo, pRAPTPW.Walls(iW).c, iW, CU_fd_Bot, DoIreport, DrawBehavior)
+            Ks2P = STORER_EquivalentStrutStiffness(iPh, CI, vPej.Corners, CM, pRAPTPW.ProjectInfo, pRAPTPW.Walls(iW).GroundWater, iW, CU_fd_Bot, DoIreport, DrawBehavior)
             If Ks2P > 0.0 Then
                 As_M = Clough_As(Ks2P)
             End If

@@ -12,8 +12,8 @@ Partial Module TunnelData
 
 
         STRcheck.IsLocalBuckling = False
-        If Design.Walls(0).S(i).EQ_Use Then
-            If Design.Walls(0).S(i).EQ_ax <> 0 Or Design.Walls(0).S(i).EQ_ay <> 0 Then
+        If Design.Walls(0).Stages(i).EQ_Use Then
+            If Design.Walls(0).Stages(i).EQ_ax <> 0 Or Design.Walls(0).Stages(i).EQ_ay <> 0 Then
                 Try
                     STRcheck.IsLocalBuckling = True
                 Catch ex As Exception
@@ -96,8 +96,8 @@ Partial Module TunnelData
                 For z = 0 To ix
                     Dim fDouble As Double = 1
 
-                    If Design.Walls(0).S(i).UseWallFS = True Then
-                        fDouble = Design.Walls(0).S(i).FS_STR_Wall
+                    If Design.Walls(0).Stages(i).UseWallFS = True Then
+                        fDouble = Design.Walls(0).Stages(i).FS_STR_Wall
                         DesignLog.Add_SimpleEqual("Factor Of Safety for (WALL) Structural Strength LSD:", "Design Wall FOS", CStr(Math.Round(fDouble, 2)), "")
                     End If
 
@@ -170,8 +170,8 @@ Partial Module TunnelData
                     P1.ShearY = 0
 
                     Dim fDouble As Double = 1
-                    If SteelCodes.CodeRecords(Design.SteelCodeIndex).IsEnabled And Design.Walls(0).S(i).UseWallFS = True Then
-                        fDouble = Design.Walls(0).S(i).FS_STR_Wall
+                    If SteelCodes.CodeRecords(Design.SteelCodeIndex).IsEnabled And Design.Walls(0).Stages(i).UseWallFS = True Then
+                        fDouble = Design.Walls(0).Stages(i).FS_STR_Wall
                         P1.MomentX *= fDouble
                         P1.AxialForce *= fDouble
                         P1.ShearX *= fDouble
@@ -250,8 +250,8 @@ Partial Module TunnelData
 
 
                     Dim fDouble As Double = 1
-                    If SteelCodes.CodeRecords(Design.SteelCodeIndex).IsEnabled And Design.Walls(0).S(i).UseWallFS = True Then
-                        fDouble = Design.Walls(0).S(i).FS_STR_Wall
+                    If SteelCodes.CodeRecords(Design.SteelCodeIndex).IsEnabled And Design.Walls(0).Stages(i).UseWallFS = True Then
+                        fDouble = Design.Walls(0).Stages(i).FS_STR_Wall
                         P1.MomentX *= fDouble
                         P1.AxialForce *= fDouble
                         P1.ShearX *= fDouble
@@ -319,8 +319,8 @@ Partial Module TunnelData
 
                     STRcheck.Ltotal = STRcheck.Lx
                     Dim fDouble As Double = 1
-                    If SteelCodes.CodeRecords(Design.SteelCodeIndex).IsEnabled And Design.Walls(0).S(i).UseWallFS = True Then
-                        fDouble = Design.Walls(0).S(i).FS_STR_Wall
+                    If SteelCodes.CodeRecords(Design.SteelCodeIndex).IsEnabled And Design.Walls(0).Stages(i).UseWallFS = True Then
+                        fDouble = Design.Walls(0).Stages(i).FS_STR_Wall
                         P1.MomentX *= fDouble
                         P1.AxialForce *= fDouble
                         P1.ShearX *= fDouble

@@ -202,9 +202,9 @@ Partial Module TunnelData
                         'First set the rebar parameters
                         Dim FailureStrainMax As Double
 
-                        If ds.Walls(0).S(jp).UseWallFS Then
+                        If ds.Walls(0).Stages(jp).UseWallFS Then
 
-                            FailureStrainMax = ds.Walls(0).S(jp).FS_STR_Wall
+                            FailureStrainMax = ds.Walls(0).Stages(jp).FS_STR_Wall
 
                         End If
                         'Pass the shape and reinforcement parameters needed for the optimization subroutine

@@ -41,7 +41,7 @@ Partial Module TunnelData
                     D(3, 0) = "Σrext"
                     For k = 0 To xc
                         pc += 1
-                        D(0, pc) = PROJ.Walls(0).S(k).Name
+                        D(0, pc) = PROJ.Walls(0).Stages(k).Name
                         D(1, pc) = Math.Round(SEC.crackINT(k) * fact, 3)
                         D(3, pc) = Math.Round(SEC.crackEXT(k) * fact, 3)
                     Next
@@ -50,7 +50,7 @@ Partial Module TunnelData
                     D(3, 0) = "Crakcing Internal<br />" & PROJ.ProjectInfo.DISPLACEMENT_UNITS & ""
                     For p = 0 To PROJ.GetNumberOfStages()
                         pc += 1
-                        D(0, pc) = PROJ.Walls(0).S(p).Name
+                        D(0, pc) = PROJ.Walls(0).Stages(p).Name
                         D(1, pc) = Math.Round(SEC.crackINT(p), PROJ.ProjectInfo.DECIMAL_DISPL + 3)
                         D(3, pc) = Math.Round(SEC.crackEXT(p), PROJ.ProjectInfo.DECIMAL_DISPL + 3)
                     Next
@@ -84,7 +84,7 @@ Partial Module TunnelData
                 For stage = 0 To PROJ.GetNumberOfStages()
                     pc += 1
                     Dim DI As Double = Me.InflowFactors(stage) * fact
-                    D(0, pc) = PROJ.Walls(0).S(stage).Name
+                    D(0, pc) = PROJ.Walls(0).Stages(stage).Name
                     D(1, pc) = Math.Round(DI, nd)
                 Next
                 Return D

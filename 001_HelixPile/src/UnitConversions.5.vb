@@ -236,12 +236,12 @@ Partial Module UnitConversions
                 If SoilAt_XYZ_DS.SoilType = GetInt(0) And SoilAt_XYZ_DS.UseClaySVEslope Then
                     ' The undrained-mode test reads the stage of the wall at index GetInt(1),
                     ' while the Su lookup below uses the wall found at x.
-                    If runs.Walls(GetInt(1)).S(asi).UndrainedAnalysis <> GetInt(2) Then
+                    If runs.Walls(GetInt(1)).Stages(asi).UndrainedAnalysis <> GetInt(2) Then
                         ' Stages beyond the last support reuse the last support rather than
                         ' indexing past the array.
                         Dim si As Integer = Math.Min(asi, runs.Supports.GetUpperBound(GetInt(1)))
                         Dim wi As Integer = runs.GetWallIndexAtX(x)
-                        SoilAt_XYZ_DS.Cohesion = SoilSuAt_XYZ(asi, x, y, runs.Walls(wi).S(asi), ds_boring, prof_boring, Pgrid, GetInt(0) <> 0, doadjustundrained, runs.Supports(si), SoilAt_XYZ_DS, runs, GME, stds)
+                        SoilAt_XYZ_DS.Cohesion = SoilSuAt_XYZ(asi, x, y, runs.Walls(wi).Stages(asi), ds_boring, prof_boring, Pgrid, GetInt(0) <> 0, doadjustundrained, runs.Supports(si), SoilAt_XYZ_DS, runs, GME, stds)
                     End If
                 End If
 
@@ -254,10 +254,10 @@ Partial Module UnitConversions
                 SoilAt_XYZ_DS = SoilAt_XYZ_BASE(asi, x, y, runs, ds_boring_0, prof_boring, Pgrid, doextandadjusted, doadjustundrained, prajapati_cohesion, stds, cohesion_basement)
                 'see if we have stemp in use... and adjust for that too...
                 If SoilAt_XYZ_DS.SoilType = GetInt(0) And SoilAt_XYZ_DS.UseClaySVEslope Then
-                    If runs.Walls(GetInt(1)).S(asi).UndrainedAnalysis <> GetInt(2) Then
+                    If runs.Walls(GetInt(1)).Stages(asi).UndrainedAnalysis <> GetInt(2) Then
                         Dim si As Integer = Math.Min(asi, runs.Supports.GetUpperBound(GetInt(1)))
                         Dim wi As Integer = runs.GetWallIndexAtX(x)
-                        SoilAt_XYZ_DS.Cohesion = SoilSuAt_XYZ(asi, x, y, runs.Walls(wi).S(asi), ds_boring_0, prof_boring, Pgrid, GetInt(0) <> 0, doadjustundrained, runs.Supports(si), SoilAt_XYZ_DS, runs, GME, stds)
+                        SoilAt_XYZ_DS.Cohesion = SoilSuAt_XYZ(asi, x, y, runs.Walls(wi).Stages(asi), ds_boring_0, prof_boring, Pgrid, GetInt(0) <> 0, doadjustundrained, runs.Supports(si), SoilAt_XYZ_DS, runs, GME, stds)
                     End If
                 End If
             End If
@@ -273,10 +273,10 @@ Partial Module UnitConversions
             SoilAt_XYZ_DS = SoilAt_XYZ_BASE(asi, x, y, runs, ds_boring_0, prof_boring, Pgrid, doextandadjusted, doadjustundrained, prajapati_cohesion, stds, cohesion_basement)
             'see if we have stemp in use... and adjust for that too...
             If SoilAt_XYZ_DS.SoilType = GetInt(0) And SoilAt_XYZ_DS.UseClaySVEslope Then
-                If runs.Walls(GetInt(1)).S(asi).UndrainedAnalysis <> GetInt(2) Then
+                If runs.Walls(GetInt(1)).Stages(asi).UndrainedAnalysis <> GetInt(2) Then
                     Dim si As Integer = Math.Min(asi, runs.Supports.GetUpperBound(GetInt(1)))
                     Dim wi As Integer = runs.GetWallIndexAtX(x)
-                    SoilAt_XYZ_DS.Cohesion = SoilSuAt_XYZ(asi, x, y, runs.Walls(wi).S(asi), ds_boring_0, prof_boring, Pgrid, GetInt(0) <> 0, doadjustundrained, runs.Supports(si), SoilAt_XYZ_DS, runs, GME, stds)
+                    SoilAt_XYZ_DS.Cohesion = SoilSuAt_XYZ(asi, x, y, runs.Walls(wi).Stages(asi), ds_boring_0, prof_boring, Pgrid, GetInt(0) <> 0, doadjustundrained, runs.Supports(si), SoilAt_XYZ_DS, runs, GME, stds)
                 End If
             End If
         End If

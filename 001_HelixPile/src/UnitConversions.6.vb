@@ -34,7 +34,7 @@ Partial Module UnitConversions
                 ' Mode 0 keeps drained c and phi. Mode 1 replaces phi with a constant and c with
                 ' Su. Mode 2 does the same only for layers flagged IsUndrained. Mode 3 pairs FRu
                 ' with Su.
-                Select Case section.Walls(BinaryResources.GetInt(1)).S(stage).UndrainedAnalysis
+                Select Case section.Walls(BinaryResources.GetInt(1)).Stages(stage).UndrainedAnalysis
                     Case Is = 0 'Frictional
                         soil.Cohesion = soils.Item(boring.Layers(layerIndex).a).Cohesion
                         soil.FrictionAngle = soils.Item(boring.Layers(layerIndex).a).FrictionAngle
@@ -66,28 +66,28 @@ Partial Module UnitConversions
             End If
             ' Anisotropy is applied before the partial factors, so the factors divide the adjusted
             ' strength.
-            If soil.AnisotropyMode > BinaryResources.GetInt(1) Then soil.SetAdjustedStrength(adjustValue, BinaryResources.GetInt(0) <> 0, section.Walls(BinaryResources.GetInt(1)).S(stage).UndrainedAnalysis)
+            If soil.AnisotropyMode > BinaryResources.GetInt(1) Then soil.SetAdjustedStrength(adjustValue, BinaryResources.GetInt(0) <> 0, section.Walls(BinaryResources.GetInt(1)).Stages(stage).UndrainedAnalysis)
             ' A stage that uses multiple codes, or a call without support codes, takes its factors
             ' from the stage's own code case. If the layer is not in variation or the stage code
             ' is off, control jumps to TestFactors. That skips the support code block and the PL
             ' factor.
-            If section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).UseMultipleCodes OrElse useSupportCodes = False Then
-                If soil.UseInVariation And section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Use And If(section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
+            If section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UseMultipleCodes OrElse useSupportCodes = False Then
+                If soil.UseInVariation And section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Use And If(section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
                     ' All five factors start from the same default. Any factor the chosen case
                     ' does not set keeps it.
                     cFactor = BinaryResources.GetDouble(9) : suFactor = BinaryResources.GetDouble(9) : frFactor = BinaryResources.GetDouble(9) : plFactor = BinaryResources.GetDouble(9) : cohesionFactor = BinaryResources.GetDouble(9)
                     If nailFactors = False Then
-                        frFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_Fr
-                        cFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_C
-                        suFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_Su
-                        plFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_PL
+                        frFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Case).F_Fr
+                        cFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Case).F_C
+                        suFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Case).F_Su
+                        plFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Case).F_PL
                     Else
-                        frFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_FrNailM
-                        cFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_CnailM
-                        suFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_SuNailM
+                        frFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Case).F_FrNailM
+                        cFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Case).F_CnailM
+                        suFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Case).F_SuNailM
                         ' The PL factor is the same in both branches; the nail mode only changes
                         ' the friction, cohesion and Su factors.
-                        plFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_PL
+                        plFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Case).F_PL
                     End If
 
                 Else
@@ -101,7 +101,7 @@ Partial Module UnitConversions
             ' support's code case. The PL factor still comes from the stage's case.
             If useSupportCodes = True Then
                 cohesionFactor = BinaryResources.GetDouble(9)
-                plFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).S(stage).SoilCode_Case).F_PL
+                plFactor = SoilCodeDefaults.ProjectSections(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Index).Cases(section.Walls(BinaryResources.GetInt(1)).Stages(stage).SoilCode_Case).F_PL
                 If nailFactors = False Then
                     frFactor = SoilCodeDefaults.ProjectSections(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_Fr
                     cFactor = SoilCodeDefaults.ProjectSections(section.Supports(BinaryResources.GetInt(1)).SoilCode_Index).Cases(section.Supports(BinaryResources.GetInt(1)).SoilCode_Case).F_C
@@ -118,7 +118,7 @@ Partial Module UnitConversions
             ' The mode read here comes from a fixed stage entry, not from the stage passed in, so
             ' it can differ from the mode used to pick the strengths above.
             If soils.Item(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) Then
-                Select Case section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).UndrainedAnalysis
+                Select Case section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UndrainedAnalysis
                     Case Is = 0
                         cohesionFactor = cFactor
                     Case Is = 1
@@ -151,7 +151,7 @@ Partial Module UnitConversions
             ' frFactor is swapped for suFactor only after the constant volume and peak angles have
             ' been factored. In this mode only FrictionAngle gets the undrained factor, so moving
             ' this block up would change the other two angles as well.
-            If soils.Item(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) And section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).UndrainedAnalysis = BinaryResources.GetInt(2) Then
+            If soils.Item(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) And section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UndrainedAnalysis = BinaryResources.GetInt(2) Then
                 frFactor = suFactor
             End If
             soil.FrictionAngle = Math.Atan(Math.Tan(soil.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frFactor) * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10)
@@ -167,7 +167,7 @@ TestFactors:
             ' This is the fallback factoring, taken from the first case of the codes argument. If
             ' the layer is not in variation or the stage doesn't use multiple codes, the strengths
             ' pass through unfactored.
-            If soil.UseInVariation And section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).UseMultipleCodes Then
+            If soil.UseInVariation And section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UseMultipleCodes Then
 
                 cFactor = BinaryResources.GetDouble(9) : suFactor = BinaryResources.GetDouble(9) : frFactor = BinaryResources.GetDouble(9) : plFactor = BinaryResources.GetDouble(9) : cohesionFactor = BinaryResources.GetDouble(9)
                 If nailFactors = False Then
@@ -180,7 +180,7 @@ TestFactors:
                     suFactor = codes.Cases(BinaryResources.GetInt(1)).F_SuNailM
                 End If
                 If soils.Item(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) Then
-                    Select Case section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).UndrainedAnalysis
+                    Select Case section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UndrainedAnalysis
                         Case Is = 0
                             cohesionFactor = cFactor
                         Case Is = 1
@@ -203,7 +203,7 @@ TestFactors:
                     soil.FRpeak = Math.Atan(Math.Tan(soil.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frFactor) * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10)
                 End If
 
-                If soils.Item(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) And section.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).UndrainedAnalysis = BinaryResources.GetInt(2) Then
+                If soils.Item(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) And section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UndrainedAnalysis = BinaryResources.GetInt(2) Then
                     frFactor = suFactor
                 End If
 
@@ -346,7 +346,7 @@ ApplyFriction:
         ' of a wall can resolve differently.
         Dim wallIndex As Integer = section.GetWallIndexAtX(x)
         Dim wall As WallAnalysis.RetainingWall = section.Walls(wallIndex).MyWall
-        Dim stageSettings As StageListHelpers.StageSettings = section.Walls(wallIndex).S(stage)
+        Dim stageSettings As StageListHelpers.StageSettings = section.Walls(wallIndex).Stages(stage)
         Return LayerAt_XYZ(stage, x, elevation, stageSettings, boring, wall, section, useEquivalent, soils, project)
     End Function
 
@@ -460,7 +460,7 @@ ApplyFriction:
             If section.UpdateSuAtEveryStage Then suStage = stage
             surfaceY = SurfaceCalculations.Y_SurfaceGeneral(stage, x, section, project)
             If elevation <= surfaceY Then
-                Dim waterLevel As Double = FlowBoundaryHelpers.Water_EL(stage, x, section, waterIndex, section.Walls(BinaryResources.GetInt(1)).S(stage))
+                Dim waterLevel As Double = FlowBoundaryHelpers.Water_EL(stage, x, section, waterIndex, section.Walls(BinaryResources.GetInt(1)).Stages(stage))
 
                 ' Pore pressure is computed only below the water level; above it the value stays
                 ' 0.

@@ -613,19 +613,19 @@ Module WallAnalysis
 
         Public Function Width() As Double
             Dim Result As Double
-            Result = RES.Width
+            Result = RES.W
             Return Result
         End Function
 
         Public Function Length() As Double
             Dim Result As Double
-            Result = RES.Length
+            Result = RES.L
             Return Result
         End Function
 
         Public Function ReturnBottom() As Double
             Dim Result As Double
-            Result = RES.Top - RES.Length
+            Result = RES.Top - RES.L
             Return Result
         End Function
 
@@ -782,7 +782,7 @@ Module WallAnalysis
                 W2.RES.Top = RES.Top
                 W2.RES.X = RES.X
                 W2.RES.Y = RES.Y
-                W2.RES.Length = RES.Length
+                W2.RES.L = RES.L
                 W2.SpanIndex = SpanIndex
             End If
 

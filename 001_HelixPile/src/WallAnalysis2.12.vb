@@ -120,7 +120,7 @@ Partial Module WallAnalysis2
                 Dim xt, WaterEL As Double
                 xt = aoStage.RES.x
                 If iWall > 0 Then xt = aWall.RightSurface(0).X
-                WaterEL = FlowBoundaryHelpers.Water_EL(iStage, xt, aoln, iWaterRef, aoln.Walls(0).S(iStage))
+                WaterEL = FlowBoundaryHelpers.Water_EL(iStage, xt, aoln, iWaterRef, aoln.Walls(0).Stages(iStage))
 
                 'Create an equivalent Q layer
                 ' Set qwt at boring, or equivalent boring, with additional layer

@@ -4,14 +4,14 @@ Module WallAnalysis3
 
         Public X As Double
         Public Y As Double
-        Public Width As Double
+        Public W As Double
         Public Top As Double
-        Public Length As Double
+        Public L As Double
         Public Thickness As Double
         Public Spacing As Double
         Public WallSectionIndex As Integer
         Public ElementLengths() As Double
-        Public Elevations() As Double
+        Public EL() As Double
         Public Excluded(,) As Boolean
         Public CapacityPositive(,) As Double
         Public CapacityNegative(,) As Double
@@ -146,7 +146,7 @@ Module WallAnalysis3
             ReDim Preserve Me.PositiveIndex(0 To C)
             ReDim Preserve Me.NegativeIndex(0 To C)
             ReDim Preserve Me.ElementLengths(0 To W)
-            ReDim Preserve Me.Elevations(0 To W)
+            ReDim Preserve Me.EL(0 To W)
             ReDim Me.CapacityPositive(0 To W, 0 To C)
             ReDim Me.CapacityNegative(0 To W, 0 To C)
             ReDim Me.ReserveRatioPositive(0 To W, 0 To C)
@@ -308,7 +308,7 @@ Module WallAnalysis3
                 W2.Top = Me.Top
                 W2.X = Me.X
                 W2.Y = Me.Y
-                W2.Length = Me.Length
+                W2.L = Me.L
             End If
 
             Dim Load, LC As Integer

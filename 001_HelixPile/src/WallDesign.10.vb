@@ -49,7 +49,7 @@ Partial Module WallDesign
 
         If Not skipDesign Then
             checkStrut = CBool(BinaryResources.GetInt(1))
-            RequiresCheckSpacing = SlabDesign.MaterialCodes(codeIndex).ExamineIfHighSeismicApplies(design, design.Walls(wallIndex).S(DesignLcase))
+            RequiresCheckSpacing = SlabDesign.MaterialCodes(codeIndex).ExamineIfHighSeismicApplies(design, design.Walls(wallIndex).Stages(DesignLcase))
 
             section.UseSlabs = CBool(BinaryResources.GetInt(1))
 
@@ -92,7 +92,7 @@ Partial Module WallDesign
                     Else
                         shearFactor = factor
                         If wall.UsePlainConcrete = False Then
-                            VSP_CIRCOL_NEW(section, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).S(DesignLcase).UseWallAxial, wall, ServiceCombination)
+                            VSP_CIRCOL_NEW(section, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).Stages(DesignLcase).UseWallAxial, wall, ServiceCombination)
                             RequiresCheckSpacing = CBool(BinaryResources.GetInt(0))
                             shearFactor = FS_Wall_Shear_GFRP(wall, shearFactor, ServiceCombination)
                         Else
@@ -151,7 +151,7 @@ Partial Module WallDesign
                     Else
                         shearFactor = factor
                         If wall.UsePlainConcrete = False Then
-                            VSP_CIRCOL_NEW(section, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).S(DesignLcase).UseWallAxial, wall, ServiceCombination)
+                            VSP_CIRCOL_NEW(section, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).Stages(DesignLcase).UseWallAxial, wall, ServiceCombination)
                             RequiresCheckSpacing = CBool(BinaryResources.GetInt(0))
                             shearFactor = FS_Wall_Shear_GFRP(wall, shearFactor, ServiceCombination)
 
@@ -186,7 +186,7 @@ Partial Module WallDesign
                     Else
                         shearFactor = factor
                         If wall.UsePlainConcrete = False Then
-                            VSP_CIRCOL_NEW(section, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).S(DesignLcase).UseWallAxial, wall, ServiceCombination)
+                            VSP_CIRCOL_NEW(section, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).Stages(DesignLcase).UseWallAxial, wall, ServiceCombination)
                             shearFactor = FS_Wall_Shear_GFRP(wall, shearFactor, ServiceCombination)
                             RequiresCheckSpacing = CBool(BinaryResources.GetInt(0))
                         Else
@@ -207,7 +207,7 @@ Partial Module WallDesign
                     shearFactor = FS_Wall_Shear_GFRP(wall, shearFactor, ServiceCombination)
 
 
-                    VSP_DIAPHRAGM_RECT(wall, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).S(DesignLcase).UseWallAxial, section, ServiceCombination)
+                    VSP_DIAPHRAGM_RECT(wall, stage, design.ProjectInfo, SlabDesign.MaterialCodes(design.ConcCodeIndex), design.Walls(BinaryResources.GetInt(1)).Stages(DesignLcase).UseWallAxial, section, ServiceCombination)
 
                     If applyFactor = True Then
                         If shearFactor <> BinaryResources.GetDouble(9) Then

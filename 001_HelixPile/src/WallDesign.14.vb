@@ -29,7 +29,7 @@ Partial Module WallDesign
         Section.Return_TempUserCode(loadcase, StoryIndex, INPUT_S_TEMP)
         Section.SetBeamCheckOverstress(INPUT_S_TEMP.Cases(0), GBX)
 
-        Dim PER2 As New BeamLoadFunctions.BeamLoad With {.MomentX = Abs(Solver.RES.M(Lateral_Node, loadcase)), .AxialForce = Solver.RES.P(Lateral_Node, loadcase)}
+        Dim PER2 As New BeamLoadFunctions.BeamLoad With {.MomentX = Abs(Solver.RES.Moment(Lateral_Node, loadcase)), .AxialForce = Solver.RES.Pressure(Lateral_Node, loadcase)}
         Dim SSS As String = Nothing
         ZTR.Analyze_SteelBeamComb(SBEAM, PER2, GBX, SSS, SteelCodes.CodeRecords(Group), K, Wal.SteelMatIndex, Wal.UseDoubleChannel, ZSF, EnvelopeVariableCalculationMethod, Nothing)
 
@@ -44,7 +44,7 @@ Partial Module WallDesign
 
         Section.Return_TempUserCode(loadcase, StoryIndex, INPUT_S)
         Section.SetBeamCheckOverstress(INPUT_S.Cases(0), GBX2)
-        Dim PER3 As New BeamLoadFunctions.BeamLoad With {.MomentX = Abs(Solver.RES.M(Axial_Node, Lateral_Load_Node)), .AxialForce = Solver.RES.P(Axial_Node, Lateral_Load_Node)}
+        Dim PER3 As New BeamLoadFunctions.BeamLoad With {.MomentX = Abs(Solver.RES.Moment(Axial_Node, Lateral_Load_Node)), .AxialForce = Solver.RES.Pressure(Axial_Node, Lateral_Load_Node)}
 
         Dim SSS2 As String = Nothing
         ZTR.Analyze_SteelBeamComb(SBEAM, PER3, GBX2, SSS2, SteelCodes.CodeRecords(Group), K, Wal.SteelMatIndex, Wal.UseDoubleChannel, ZSF, EnvelopeVariableCalculationMethod, Nothing)
@@ -111,7 +111,7 @@ Partial Module WallDesign
 
         Section.Return_TempUserCode(loadcase, StoryIndex, INPUT_S_TEMP)
         Section.SetBeamCheckOverstress(INPUT_S_TEMP.Cases(0), GBX)
-        Dim PER2 As New BeamLoadFunctions.BeamLoad With {.MomentX = Abs(Solver.RES.M(Lateral_Node, loadcase)), .AxialForce = Solver.RES.P(Lateral_Node, loadcase)}
+        Dim PER2 As New BeamLoadFunctions.BeamLoad With {.MomentX = Abs(Solver.RES.Moment(Lateral_Node, loadcase)), .AxialForce = Solver.RES.Pressure(Lateral_Node, loadcase)}
 
         Dim sheeterror As Double
         Dim sheeterror2 As Double
@@ -121,8 +121,8 @@ Partial Module WallDesign
 
         sheeterror = Wal.Sheet.Tf
         'Can be changed due to corrosion
-        If Section.Walls(0).S(loadcase).ShearSettings.ExamineCorrosion Then
-            sheeterror = Section.Walls(0).S(loadcase).ShearSettings.AdjustSheetBeamProperties(SBEAM, Solver.RES.EL(Lateral_Node), Section.Walls(sheetcomb).S(loadcase), loadcase, Wal.Sheet, Mt, Section.Walls(0).MyWall.X, ZSF, Section.ProjectInfo)
+        If Section.Walls(0).Stages(loadcase).ShearSettings.ExamineCorrosion Then
+            sheeterror = Section.Walls(0).Stages(loadcase).ShearSettings.AdjustSheetBeamProperties(SBEAM, Solver.RES.EL(Lateral_Node), Section.Walls(sheetcomb).Stages(loadcase), loadcase, Wal.Sheet, Mt, Section.Walls(0).MyWall.X, ZSF, Section.ProjectInfo)
         End If
 
 
@@ -147,14 +147,14 @@ Partial Module WallDesign
         Section.Return_TempUserCode(loadcase, StoryIndex, INPUT_S)
         Section.SetBeamCheckOverstress(INPUT_S.Cases(0), GBX2)
 
-        Dim PER3 As New BeamLoadFunctions.BeamLoad With {.MomentX = Abs(Solver.RES.M(Axial_Node, Lateral_Load_Node)), .AxialForce = Solver.RES.P(Axial_Node, Lateral_Load_Node)}
+        Dim PER3 As New BeamLoadFunctions.BeamLoad With {.MomentX = Abs(Solver.RES.Moment(Axial_Node, Lateral_Load_Node)), .AxialForce = Solver.RES.Pressure(Axial_Node, Lateral_Load_Node)}
 
 
         sheeterror2 = Wal.Sheet.Tf
 
         'Can be changed due to corrosion
-        If Section.Walls(0).S(Lateral_Load_Node).ShearSettings.ExamineCorrosion Then
-            sheeterror2 = Section.Walls(0).S(Lateral_Load_Node).ShearSettings.AdjustSheetBeamProperties(SBEAM, Solver.RES.EL(Axial_Node), Section.Walls(sheetcomb).S(Lateral_Load_Node), Lateral_Load_Node, Wal.Sheet, Mt_Axial, Section.Walls(0).MyWall.X, ZSF, Section.ProjectInfo)
+        If Section.Walls(0).Stages(Lateral_Load_Node).ShearSettings.ExamineCorrosion Then
+            sheeterror2 = Section.Walls(0).Stages(Lateral_Load_Node).ShearSettings.AdjustSheetBeamProperties(SBEAM, Solver.RES.EL(Axial_Node), Section.Walls(sheetcomb).Stages(Lateral_Load_Node), Lateral_Load_Node, Wal.Sheet, Mt_Axial, Section.Walls(0).MyWall.X, ZSF, Section.ProjectInfo)
         End If
 
         Z0.Analyze_SteelBeamComb(SBEAM, PER3, GBX2, SSS2, SteelCodes.CodeRecords(Group), K, Wal.SteelMatIndex, False, ZSF, Section.ProjectInfo, Nothing)

@@ -109,8 +109,8 @@ Partial Module WallDesign
         combWall1.Lb = 0
         combWall1.IsSwayFrame = False
 
-        FORCE3.MomentX = Abs(solver.RES.M(element1, stage1))
-        FORCE3.AxialForce = solver.RES.P(element1, stage1)
+        FORCE3.MomentX = Abs(solver.RES.Moment(element1, stage1))
+        FORCE3.AxialForce = solver.RES.Pressure(element1, stage1)
 
         combWall2.Kx = 1
         combWall2.Ky = 1
@@ -124,8 +124,8 @@ Partial Module WallDesign
         combWall2.Lb = 0
         combWall2.IsSwayFrame = False
 
-        FORCE4.MomentX = Abs(solver.RES.M(element2, stage2))
-        FORCE4.AxialForce = solver.RES.P(element2, stage2)
+        FORCE4.MomentX = Abs(solver.RES.Moment(element2, stage2))
+        FORCE4.AxialForce = solver.RES.Pressure(element2, stage2)
         Dim IntermediateWall As SteelBeamXml.BeamCheckData = Nothing
         Select Case wall.Sheet
         End Select
@@ -139,17 +139,17 @@ Partial Module WallDesign
             xind = element1
             yind = stage1
         End If
-        Dim tfac = design.Walls(wallIndex).S(yind).FS_STR_Wall
+        Dim tfac = design.Walls(wallIndex).Stages(yind).FS_STR_Wall
         If TimberDesignModule.TimberDesignCodes(design.ConcCodeUlt).IsService = True Then tfac = 1
         Dim [Const] = New TimberDesignModule.DesignCalculator
         Dim extensometer As Wall = New Wall()
-        Dim vista = Max(Abs(solver.RES.VI(xind, yind)), Abs(solver.RES.VJ(xind, yind)))
+        Dim vista = Max(Abs(solver.RES.ShearI(xind, yind)), Abs(solver.RES.ShearJ(xind, yind)))
         Dim WallForce As BeamLoadFunctions.BeamLoad = New BeamLoadFunctions.BeamLoad()
-        WallForce.MomentX = Abs(solver.RES.M(xind, yind) * tfac)
-        WallForce.AxialForce = solver.RES.P(xind, yind) * tfac
+        WallForce.MomentX = Abs(solver.RES.Moment(xind, yind) * tfac)
+        WallForce.AxialForce = solver.RES.Pressure(xind, yind) * tfac
         Dim GoodList As List(Of Double) = New List(Of Double)
         Dim WIND As Boolean
-        If design.Walls(wallIndex).S(yind).im = 0 Then WIND = True
+        If design.Walls(wallIndex).Stages(yind).im = 0 Then WIND = True
         For ii = 0 To sectionsTemp.Count - 1
             Dim xt As Double = sectionsTemp(ii)
             Dim twx As Double = project.GeneralInfo.z
@@ -247,8 +247,8 @@ Partial Module WallDesign
 
         combWall1.IsSwayFrame = False
 
-        FORCE1.MomentX = Abs(solver.RES.M(element1, stage1))
-        FORCE1.AxialForce = solver.RES.P(element1, stage1)
+        FORCE1.MomentX = Abs(solver.RES.Moment(element1, stage1))
+        FORCE1.AxialForce = solver.RES.Pressure(element1, stage1)
 
         EV_ExcavationLevels.Analyze_SteelBeamComb(SelectedSection, FORCE1, combWall1, msgstr, SteelCodes.CodeRecords(codeIndex), unitIndex, wall.SteelMatIndex, wall.UseDoubleChannel, Bolt, projectInfo, Nothing)
 
@@ -267,8 +267,8 @@ Partial Module WallDesign
         Dim W_Temp2 = New SoilCodeDefaults.SoilCodeSet()
         aeFemDesign.Return_TempUserCode(stage1, HS, W_Temp2)
         aeFemDesign.SetBeamCheckOverstress(W_Temp2.Cases(0), combWall2)
-        FORCE2.MomentX = Abs(solver.RES.M(element2, stage2))
-        FORCE2.AxialForce = solver.RES.P(element2, stage2)
+        FORCE2.MomentX = Abs(solver.RES.Moment(element2, stage2))
+        FORCE2.AxialForce = solver.RES.Pressure(element2, stage2)
 
         EV_ExcavationLevels.Analyze_SteelBeamComb(SelectedSection, FORCE2, combWall2, msgstr1, SteelCodes.CodeRecords(codeIndex), unitIndex, wall.SteelMatIndex, wall.UseDoubleChannel, Bolt, projectInfo, Nothing)
         Dim IMPORTANT As Boolean
@@ -311,15 +311,15 @@ Partial Module WallDesign
         Dim Good As Boolean = True
         Try
             Dim Ix As Double = wall.Diaphragm(0).MomentOfInertiaX / (17 * wall.Diaphragm(0).Height)
-            Dim ForceM As Double = Abs(solver.RES.M(element1, stage1))
+            Dim ForceM As Double = Abs(solver.RES.Moment(element1, stage1))
             Dim windfactor As Double = 1
             If stages(stage1).UseWallFS = True Then windfactor = stages(stage1).FS_STR_Wall
-            Dim FC1 = SlabDesign.PlainConcrete_McapMinFc(Ix, wall.Diaphragm(0).Area, solver.RES.P(element1, stage1), ForceM, wall.FcTP, codeIndex, windfactor, projectInfo)
+            Dim FC1 = SlabDesign.PlainConcrete_McapMinFc(Ix, wall.Diaphragm(0).Area, solver.RES.Pressure(element1, stage1), ForceM, wall.FcTP, codeIndex, windfactor, projectInfo)
 
-            ForceM = Abs(solver.RES.M(element2, stage2))
+            ForceM = Abs(solver.RES.Moment(element2, stage2))
             windfactor = 1
             If stages(stage2).UseWallFS = True Then windfactor = stages(stage2).FS_STR_Wall
-            Dim FC2 = SlabDesign.PlainConcrete_McapMinFc(Ix, wall.Diaphragm(0).Area, solver.RES.P(element2, stage2), ForceM, wall.FcTP, codeIndex, windfactor, projectInfo)
+            Dim FC2 = SlabDesign.PlainConcrete_McapMinFc(Ix, wall.Diaphragm(0).Area, solver.RES.Pressure(element2, stage2), ForceM, wall.FcTP, codeIndex, windfactor, projectInfo)
             wall.Fc = Max(FC2, FC1)
         Catch ex As Exception
             Good = False
@@ -357,15 +357,15 @@ Partial Module WallDesign
         If projectInfo.UnitSystem = 1 Then
 
 
-            FORCE1.MomentX = Abs(solver.RES.M(element1, stage1))
-            FORCE1.AxialForce = (solver.RES.P(element1, stage1))
-            FORCE2.MomentX = Abs(solver.RES.M(element2, stage2))
-            FORCE2.AxialForce = (solver.RES.P(element2, stage2))
+            FORCE1.MomentX = Abs(solver.RES.Moment(element1, stage1))
+            FORCE1.AxialForce = (solver.RES.Pressure(element1, stage1))
+            FORCE2.MomentX = Abs(solver.RES.Moment(element2, stage2))
+            FORCE2.AxialForce = (solver.RES.Pressure(element2, stage2))
         Else
-            FORCE1.MomentX = Abs(solver.RES.M(element1, stage1)) * UnitConversions.MaterialTable(0).Moment
-            FORCE1.AxialForce = solver.RES.P(element1, stage1) * UnitConversions.MaterialTable(0).PoissonRatio
-            FORCE2.MomentX = Abs(solver.RES.M(element2, stage2)) * UnitConversions.MaterialTable(0).Moment
-            FORCE2.AxialForce = solver.RES.P(element2, stage2) * UnitConversions.MaterialTable(0).PoissonRatio
+            FORCE1.MomentX = Abs(solver.RES.Moment(element1, stage1)) * UnitConversions.MaterialTable(0).Moment
+            FORCE1.AxialForce = solver.RES.Pressure(element1, stage1) * UnitConversions.MaterialTable(0).PoissonRatio
+            FORCE2.MomentX = Abs(solver.RES.Moment(element2, stage2)) * UnitConversions.MaterialTable(0).Moment
+            FORCE2.AxialForce = solver.RES.Pressure(element2, stage2) * UnitConversions.MaterialTable(0).PoissonRatio
             COm.ModifyUnits(UnitConversions.MaterialTable(0), True)
         End If
         combWall1.Kx = 1

@@ -51,17 +51,17 @@ Partial Module WallDesign
         If projectInfo.UnitSystem = 0 Then
             ' Moments enter as absolute values, so the bending direction is ignored, while axial
             ' force keeps its sign.
-            loadTop.MomentX = Abs(solver.RES.M(topCase, topStage))
-            loadTop.AxialForce = solver.RES.P(topCase, topStage)
-            loadBottom.MomentX = Abs(solver.RES.M(bottomCase, bottomStage))
-            loadBottom.AxialForce = solver.RES.P(bottomCase, bottomStage)
+            loadTop.MomentX = Abs(solver.RES.Moment(topCase, topStage))
+            loadTop.AxialForce = solver.RES.Pressure(topCase, topStage)
+            loadBottom.MomentX = Abs(solver.RES.Moment(bottomCase, bottomStage))
+            loadBottom.AxialForce = solver.RES.Pressure(bottomCase, bottomStage)
         Else
             ' Loads are scaled by MaterialTable(1) factors, and the section is converted with the
             ' same table so loads and section share one unit system.
-            loadTop.MomentX = Abs(solver.RES.M(topCase, topStage)) * MaterialTable(1).Moment
-            loadTop.AxialForce = solver.RES.P(topCase, topStage) * MaterialTable(1).PoissonRatio
-            loadBottom.MomentX = Abs(solver.RES.M(bottomCase, bottomStage)) * MaterialTable(1).Moment
-            loadBottom.AxialForce = solver.RES.P(bottomCase, bottomStage) * MaterialTable(1).PoissonRatio
+            loadTop.MomentX = Abs(solver.RES.Moment(topCase, topStage)) * MaterialTable(1).Moment
+            loadTop.AxialForce = solver.RES.Pressure(topCase, topStage) * MaterialTable(1).PoissonRatio
+            loadBottom.MomentX = Abs(solver.RES.Moment(bottomCase, bottomStage)) * MaterialTable(1).Moment
+            loadBottom.AxialForce = solver.RES.Pressure(bottomCase, bottomStage) * MaterialTable(1).PoissonRatio
             section.ModifyUnits(MaterialTable(1), CBool(1))
         End If
 

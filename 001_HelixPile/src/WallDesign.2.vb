@@ -83,7 +83,7 @@ Partial Module WallDesign
         ' The base wall is assigned (not added) first, before the loop below adds the sheet piles.
         ' Reversing the order would overwrite the additions. When S(wpb).fa is False, only the
         ' sheet piles and the zero fill set EI.
-        If NA.Walls(Iwall).S(wpb).fa Then
+        If NA.Walls(Iwall).Stages(wpb).fa Then
             ' Find_iAtEL returns a negative index when no node matches. A missing top becomes node
             ' 0, and a missing bottom becomes the last node WInod. Both are kept within 0..WInod.
             YZ1 = Find_iAtEL(solver.RES.EL, NA.Walls(Iwall).MyWall.Top)
@@ -710,13 +710,13 @@ Partial Module WallDesign
             ' An exception while distributing moments to elements is ignored, and P keeps the
             ' values already written.
             Try
-                NA.Anchors(0).DistributeBaseWallMomentsToElements(NA.Walls(Iwall).b, Iwall, NA.Anchors, MyWalls, wpb, NA.ProjectInfo, False, True, NA, ts)
+                NA.Anchors(0).DistributeBaseWallMomentsToElements(NA.Walls(Iwall).Settings, Iwall, NA.Anchors, MyWalls, wpb, NA.ProjectInfo, False, True, NA, ts)
             Catch ex As Exception
             End Try
         Else
             ' Without axial loading, this stage's P column is zeroed over nodes 0..Nd.
             For i = 0 To NA.Walls(Iwall).MyWall.Nd
-                NA.Walls(Iwall).b.RES.P(i, wpb) = 0.0#
+                NA.Walls(Iwall).Settings.RES.P(i, wpb) = 0.0#
             Next i
         End If
     End Sub
@@ -727,27 +727,27 @@ Partial Module WallDesign
             ' A new array is created only when none was passed. Calc_AxialWallLoad always passes
             ' one sized Nd+1.
             If AxialLoads Is Nothing Then
-                ReDim AxialLoads(NA.Walls(Iwall).b.RES.P.GetUpperBound(0))
+                ReDim AxialLoads(NA.Walls(Iwall).Settings.RES.P.GetUpperBound(0))
             End If
             ' Support forces go in before self weight, and both are accumulated in AxialLoads
             ' before P for this stage is written.
-            Calc_AxialWallLoadSupports(wpb, NA.Walls(Iwall).b, AxialLoads, NA.Supports2, Iwall, ts)
-            If NA.Walls(Iwall).S(wpb).ew Then
+            Calc_AxialWallLoadSupports(wpb, NA.Walls(Iwall).Settings, AxialLoads, NA.Supports2, Iwall, ts)
+            If NA.Walls(Iwall).Stages(wpb).ew Then
                 Calc_DeadWeightWallToAxial(wpb, NA, MyWalls, Iwall, AxialLoads, Steel, Concrete, Timber, ts)
             End If
             For i = 0 To NA.Walls(Iwall).MyWall.Nd
-                NA.Walls(Iwall).b.RES.P(i, wpb) = AxialLoads(i)
+                NA.Walls(Iwall).Settings.RES.P(i, wpb) = AxialLoads(i)
             Next i
         Catch ex As Exception
         End Try
         ' Surcharges and line loads are called after P for this stage has been written. Each sits
         ' in its own Try, so a failure in one does not stop the next.
         Try
-            SoilSpringSetup.PAXIAL_VerticalSurcharge(NA.Surcharges, wpb, NA.Walls(Iwall).b, Iwall)
+            SoilSpringSetup.PAXIAL_VerticalSurcharge(NA.Surcharges, wpb, NA.Walls(Iwall).Settings, Iwall)
         Catch ex As Exception
         End Try
         Try
-            SoilSpringSetup.PAXIAL_VerticalLineLoads(NA.LineLoads, NA.Walls(Iwall).b, Iwall, wpb)
+            SoilSpringSetup.PAXIAL_VerticalLineLoads(NA.LineLoads, NA.Walls(Iwall).Settings, Iwall, wpb)
         Catch ex As Exception
         End Try
     End Sub

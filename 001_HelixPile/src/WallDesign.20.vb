@@ -159,7 +159,7 @@ Partial Module WallDesign
                 RES.SoilStressAq(Jp, i) *= UnitsOld.Dx
                 RES.PassivePressureQ(Jp, i) *= UnitsOld.L
                 RES.PassivePressureR(Jp, i) *= UnitsOld.L
-                RES.RES.M(Jp, i) *= UnitsOld.Moment
+                RES.RES.Moment(Jp, i) *= UnitsOld.Moment
                 RES.RES.d(Jp, i) *= UnitsOld.Moment
                 RES.RES.e(Jp, i) *= UnitsOld.Moment
                 RES.SurchargeK(Jp, i) *= UnitsOld.SectionModulus
@@ -192,8 +192,8 @@ Partial Module WallDesign
                 RES.PoreWaterJ(Jp, i) *= UnitsOld.SectionModulus
                 RES.EarthquakeAc(Jp, i) *= UnitsOld.SectionModulus
                 RES.EarthquakeAd(Jp, i) *= UnitsOld.SectionModulus
-                RES.RES.VI(Jp, i) *= UnitsOld.PoissonRatio
-                RES.RES.VJ(Jp, i) *= UnitsOld.PoissonRatio
+                RES.RES.ShearI(Jp, i) *= UnitsOld.PoissonRatio
+                RES.RES.ShearJ(Jp, i) *= UnitsOld.PoissonRatio
                 RES.RES.f(Jp, i) *= UnitsOld.PoissonRatio
                 RES.RES.g(Jp, i) *= UnitsOld.PoissonRatio
                 RES.WaterPressureO(Jp, i) *= UnitsOld.SectionModulus
@@ -204,34 +204,34 @@ Partial Module WallDesign
     Public Sub CalculateBucklingHoop_DesignSection(ByRef GeneralInfo As SummaryTableBuilder.DesignSection, ByRef MessageLog As FileUtilities.LogFile, ByRef StageConstruction As CountryLookup.ProjectModel)
         If GeneralInfo.ShapeType = shapes.DesignSection And GeneralInfo.UseSprings Then
             For i = 0 To GeneralInfo.GetNumberOfStages
-                GeneralInfo.Walls(0).S(i).fr = False
-                GeneralInfo.Walls(0).b.RES.z(i) = zero
-                GeneralInfo.Walls(0).b.RES.w(i) = zero
-                GeneralInfo.Walls(0).S(i).fs = 100.0
-                GeneralInfo.Walls(0).b.RES.aa = zero
-                GeneralInfo.Walls(0).b.RES.ab = zero
-                GeneralInfo.Walls(0).b.RES.ac = zero
-                GeneralInfo.Walls(0).b.RES.ad = zero
-                If GeneralInfo.Walls(0).S(i).SpringIsCalculated = True Then
-                    If GeneralInfo.Walls(0).S(i).fa Then
-                        Call Calculate_MinFShoop(CType(GeneralInfo.GetWallSection(0, StageConstruction), Wall), MessageLog, i, GeneralInfo.Walls(0).S(i), GeneralInfo.Walls(0).b.RES.u(i), GeneralInfo.Walls(0).b.RES.v(i), GeneralInfo.Walls(0).b.RES.L, GeneralInfo.Walls(0).b, GeneralInfo.Walls(0).MyWall, StageConstruction)
-                        GeneralInfo.Walls(0).b.RES.aa = System.Math.Max(GeneralInfo.Walls(0).b.RES.aa, GeneralInfo.Walls(0).b.RES.u(i))
-                        GeneralInfo.Walls(0).b.RES.ab = System.Math.Min(GeneralInfo.Walls(0).b.RES.ab, GeneralInfo.Walls(0).b.RES.v(i))
-                        GeneralInfo.Walls(0).b.RES.ac = System.Math.Max(GeneralInfo.Walls(0).b.RES.ac, GeneralInfo.Walls(0).b.RES.w(i))
-                        GeneralInfo.Walls(0).b.RES.ad = System.Math.Min(GeneralInfo.Walls(0).b.RES.ad, GeneralInfo.Walls(0).b.RES.z(i))
+                GeneralInfo.Walls(0).Stages(i).fr = False
+                GeneralInfo.Walls(0).Settings.RES.z(i) = zero
+                GeneralInfo.Walls(0).Settings.RES.w(i) = zero
+                GeneralInfo.Walls(0).Stages(i).fs = 100.0
+                GeneralInfo.Walls(0).Settings.RES.aa = zero
+                GeneralInfo.Walls(0).Settings.RES.ab = zero
+                GeneralInfo.Walls(0).Settings.RES.ac = zero
+                GeneralInfo.Walls(0).Settings.RES.ad = zero
+                If GeneralInfo.Walls(0).Stages(i).SpringIsCalculated = True Then
+                    If GeneralInfo.Walls(0).Stages(i).fa Then
+                        Call Calculate_MinFShoop(CType(GeneralInfo.GetWallSection(0, StageConstruction), Wall), MessageLog, i, GeneralInfo.Walls(0).Stages(i), GeneralInfo.Walls(0).Settings.RES.u(i), GeneralInfo.Walls(0).Settings.RES.v(i), GeneralInfo.Walls(0).Settings.RES.L, GeneralInfo.Walls(0).Settings, GeneralInfo.Walls(0).MyWall, StageConstruction)
+                        GeneralInfo.Walls(0).Settings.RES.aa = System.Math.Max(GeneralInfo.Walls(0).Settings.RES.aa, GeneralInfo.Walls(0).Settings.RES.u(i))
+                        GeneralInfo.Walls(0).Settings.RES.ab = System.Math.Min(GeneralInfo.Walls(0).Settings.RES.ab, GeneralInfo.Walls(0).Settings.RES.v(i))
+                        GeneralInfo.Walls(0).Settings.RES.ac = System.Math.Max(GeneralInfo.Walls(0).Settings.RES.ac, GeneralInfo.Walls(0).Settings.RES.w(i))
+                        GeneralInfo.Walls(0).Settings.RES.ad = System.Math.Min(GeneralInfo.Walls(0).Settings.RES.ad, GeneralInfo.Walls(0).Settings.RES.z(i))
                     End If
                     If GeneralInfo.Anchors.Count <> 0 Then
                         For j = 0 To GeneralInfo.Anchors.Count - 1
                             If GeneralInfo.Anchors(j).IsActive(i) Then
                                 Dim ztop = GeneralInfo.Anchors(j).Top
                                 Dim zbot = GeneralInfo.Anchors(j).Bottom
-                                GeneralInfo.Anchors(j).ComputeHoopStresses(i, StageConstruction.Walls, MessageLog, GeneralInfo.Walls(0).S(i), GeneralInfo.Walls(0).MyWall, StageConstruction, GeneralInfo.Walls(0).b)
+                                GeneralInfo.Anchors(j).ComputeHoopStresses(i, StageConstruction.Walls, MessageLog, GeneralInfo.Walls(0).Stages(i), GeneralInfo.Walls(0).MyWall, StageConstruction, GeneralInfo.Walls(0).Settings)
                                 If GeneralInfo.Anchors(j).Buckled(i) Then
-                                    If GeneralInfo.Walls(0).S(i).fr Then
-                                        GeneralInfo.Walls(0).S(i).fs = System.Math.Min(GeneralInfo.Walls(0).S(i).fs, GeneralInfo.Anchors(j).BucklingStresses(i))
+                                    If GeneralInfo.Walls(0).Stages(i).fr Then
+                                        GeneralInfo.Walls(0).Stages(i).fs = System.Math.Min(GeneralInfo.Walls(0).Stages(i).fs, GeneralInfo.Anchors(j).BucklingStresses(i))
                                     Else
-                                        GeneralInfo.Walls(0).S(i).fr = True
-                                        GeneralInfo.Walls(0).S(i).fs = GeneralInfo.Anchors(j).BucklingStresses(i)
+                                        GeneralInfo.Walls(0).Stages(i).fr = True
+                                        GeneralInfo.Walls(0).Stages(i).fs = GeneralInfo.Anchors(j).BucklingStresses(i)
                                     End If
                                 End If
                             End If
@@ -241,15 +241,15 @@ Partial Module WallDesign
             Next
             Call HoopCheck_PassStressToCombinedRatios(GeneralInfo, StageConstruction)
         Else
-            GeneralInfo.Walls(0).b.RES.aa = zero
-            GeneralInfo.Walls(0).b.RES.ab = zero
-            GeneralInfo.Walls(0).b.RES.ac = zero
-            GeneralInfo.Walls(0).b.RES.ad = zero
+            GeneralInfo.Walls(0).Settings.RES.aa = zero
+            GeneralInfo.Walls(0).Settings.RES.ab = zero
+            GeneralInfo.Walls(0).Settings.RES.ac = zero
+            GeneralInfo.Walls(0).Settings.RES.ad = zero
             For i = 0 To GeneralInfo.GetNumberOfStages
-                GeneralInfo.Walls(0).S(i).fr = False
-                GeneralInfo.Walls(0).S(i).fs = 100.0
-                GeneralInfo.Walls(0).b.RES.z(i) = zero
-                GeneralInfo.Walls(0).b.RES.w(i) = zero
+                GeneralInfo.Walls(0).Stages(i).fr = False
+                GeneralInfo.Walls(0).Stages(i).fs = 100.0
+                GeneralInfo.Walls(0).Settings.RES.z(i) = zero
+                GeneralInfo.Walls(0).Settings.RES.w(i) = zero
             Next
         End If
     End Sub

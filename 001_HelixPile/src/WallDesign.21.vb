@@ -16,12 +16,12 @@ Partial Module WallDesign
             ' Reset every stage so an override from an earlier stage never carries into this one.
             F_Wall = BinaryResources.GetDouble(9)
 
-            If DesignObject.Walls(BinaryResources.GetInt(1)).S(cs).UseWallFS Then
-                F_Wall = DesignObject.Walls(BinaryResources.GetInt(1)).S(cs).FS_STR_Wall
+            If DesignObject.Walls(BinaryResources.GetInt(1)).Stages(cs).UseWallFS Then
+                F_Wall = DesignObject.Walls(BinaryResources.GetInt(1)).Stages(cs).FS_STR_Wall
             End If
             ' Checked after the wall's own factor, so a user soil-code factor wins when both are
             ' set.
-            If DesignObject.Walls(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).SoilCode_Use Then
+            If DesignObject.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).SoilCode_Use Then
                 F_Wall = UserSectionCode.S(BinaryResources.GetInt(1)).F_Wall
             End If
 
@@ -31,7 +31,7 @@ Partial Module WallDesign
                 ' factor.
                 If DesignObject.BaseWallIsActive(i, cs) Then
 
-                    HoopCheck_PassStressToCombinedRatios(DesignObject.Walls(i).b, cs, SlabDesign.MaterialCodes(DesignObject.ConcCodeIndex), F_Wall, DesignObject.ProjectInfo, DesignObject.Walls(i).MyWall.L, CType(DesignObject.GetWallSection(i, SoilCodes), Wall), DesignObject.Walls(i).MyWall)
+                    HoopCheck_PassStressToCombinedRatios(DesignObject.Walls(i).Settings, cs, SlabDesign.MaterialCodes(DesignObject.ConcCodeIndex), F_Wall, DesignObject.ProjectInfo, DesignObject.Walls(i).MyWall.L, CType(DesignObject.GetWallSection(i, SoilCodes), Wall), DesignObject.Walls(i).MyWall)
                 End If
             Next
         Next

@@ -38,10 +38,10 @@ Partial Module WallDesign
                     target.RES.h(node) = source.RES.h(node)
                     For stage = 0 To NumberOfStages
                         target.RES.c(node, stage) = source.RES.c(node, stage)
-                        target.RES.P(node, stage) = source.RES.P(node, stage)
-                        target.RES.M(node, stage) = source.RES.M(node, stage)
-                        target.RES.VI(node, stage) = source.RES.VI(node, stage)
-                        target.RES.VJ(node, stage) = source.RES.VJ(node, stage)
+                        target.RES.Pressure(node, stage) = source.RES.Pressure(node, stage)
+                        target.RES.Moment(node, stage) = source.RES.Moment(node, stage)
+                        target.RES.ShearI(node, stage) = source.RES.ShearI(node, stage)
+                        target.RES.ShearJ(node, stage) = source.RES.ShearJ(node, stage)
                         target.DisplacementDx(node, stage) = source.DisplacementDx(node, stage)
                         target.SoilStressAq(node, stage) = source.SoilStressAq(node, stage)
                         target.SoilStressAn(node, stage) = source.SoilStressAn(node, stage)
@@ -306,10 +306,10 @@ Partial Module WallDesign
             Catch ex As Exception
             End Try
             Try
-                wall.RES.P(i, TargetStage) = wall.RES.P(i, SourceStage)
-                wall.RES.VI(i, TargetStage) = wall.RES.VI(i, SourceStage)
-                wall.RES.VJ(i, TargetStage) = wall.RES.VJ(i, SourceStage)
-                wall.RES.M(i, TargetStage) = wall.RES.M(i, SourceStage)
+                wall.RES.Pressure(i, TargetStage) = wall.RES.Pressure(i, SourceStage)
+                wall.RES.ShearI(i, TargetStage) = wall.RES.ShearI(i, SourceStage)
+                wall.RES.ShearJ(i, TargetStage) = wall.RES.ShearJ(i, SourceStage)
+                wall.RES.Moment(i, TargetStage) = wall.RES.Moment(i, SourceStage)
                 wall.DisplacementDx(i, TargetStage) = wall.DisplacementDx(i, SourceStage)
                 wall.SoilStressAq(i, TargetStage) = wall.SoilStressAq(i, SourceStage)
                 wall.SoilStressAn(i, TargetStage) = wall.SoilStressAn(i, SourceStage)

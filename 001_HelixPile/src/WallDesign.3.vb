@@ -3,17 +3,17 @@ Partial Module WallDesign
     Public Sub Calc_DeadWeightWallToAxial(ByRef j As Integer, ByRef MyProject As SummaryTableBuilder.DesignSection, ByRef Walls() As WallDesign.Wall, ByRef TotalWalls As Integer, ByRef Pa() As Double, ByRef WallAxialLoads() As MaterialRoutines.Material, ByRef WallShearLoads() As MaterialRoutines.Material, ByRef WallMomentLoads() As MaterialRoutines.Material, ByRef SectionCenter As CountryLookup.ProjectModel)
         Dim iTop, iBottom As Integer
         If MyProject.BaseWallIsActive(TotalWalls, j) Then
-            iTop = Find_iAtEL(MyProject.Walls(TotalWalls).b.RES.EL, MyProject.Walls(TotalWalls).MyWall.Top)
-            iBottom = Find_iAtEL(MyProject.Walls(TotalWalls).b.RES.EL, MyProject.Walls(TotalWalls).MyWall.Top - MyProject.Walls(TotalWalls).MyWall.L)
-            Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, MyProject.GetWallSection(TotalWalls, SectionCenter), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.Spacing, MyProject.Walls(TotalWalls).b, SectionCenter.StructuralMaterials)
+            iTop = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Walls(TotalWalls).MyWall.Top)
+            iBottom = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Walls(TotalWalls).MyWall.Top - MyProject.Walls(TotalWalls).MyWall.L)
+            Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, MyProject.GetWallSection(TotalWalls, SectionCenter), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.Spacing, MyProject.Walls(TotalWalls).Settings, SectionCenter.StructuralMaterials)
         End If
         If MyProject.Anchors.Count Then
             For i = BinaryResources.GetInt(1) To MyProject.Anchors.Count - BinaryResources.GetInt(0)
                 If MyProject.Anchors(i).IsActive(j) Then
                     If MyProject.Anchors(i).WallIndex = TotalWalls Then
-                        iTop = Find_iAtEL(MyProject.Walls(TotalWalls).b.RES.EL, MyProject.Anchors(i).Top)
-                        iBottom = Find_iAtEL(MyProject.Walls(TotalWalls).b.RES.EL, MyProject.Anchors(i).Bottom)
-                        Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, Walls(MyProject.Anchors(i).WallProperty(j)), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.Spacing, MyProject.Walls(TotalWalls).b, SectionCenter.StructuralMaterials)
+                        iTop = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Anchors(i).Top)
+                        iBottom = Find_iAtEL(MyProject.Walls(TotalWalls).Settings.RES.EL, MyProject.Anchors(i).Bottom)
+                        Calc_DeadWeightWallToAxialBase(j, iTop, iBottom, Walls(MyProject.Anchors(i).WallProperty(j)), Pa, MyProject.ProjectInfo, WallAxialLoads, WallShearLoads, WallMomentLoads, MyProject.Walls(TotalWalls).MyWall.Spacing, MyProject.Walls(TotalWalls).Settings, SectionCenter.StructuralMaterials)
                     End If
                 End If
             Next i

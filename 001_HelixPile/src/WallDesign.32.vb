@@ -474,7 +474,7 @@ Partial Module WallDesign
             GeometryHelpers.MoveNode(n_EndArea1, -A_ProjectProperties.Spacing * BinaryResources.GetDouble(17) * Math.Cos(dblPhaseAngle), -A_ProjectProperties.Spacing * BinaryResources.GetDouble(17) * Math.Sin(dblPhaseAngle))
             GeometryHelpers.MoveNode(n_EndArea2, A_ProjectProperties.Spacing * BinaryResources.GetDouble(17) * Math.Cos(dblPhaseAngle), A_ProjectProperties.Spacing * BinaryResources.GetDouble(17) * Math.Sin(dblPhaseAngle))
 
-            Dim Lb As Double = A_ProjectProperties.Length
+            Dim Lb As Double = A_ProjectProperties.L
             attachedWalers = WalerAnalysis.Waler.ReturnMatchingWallSegment(iAtGWT, GroupIndex, Cns.Walers, True, A_Step, m_Phase, Cns, n_VNodeEnd1)
 
             ' Waler elevations collected here are passed to both the anchor and the slab lookups.

@@ -150,7 +150,7 @@ Partial Module WallDesign
                 Verification_Struct_FS = Project.SPTCarchingStructuralFS(Verification_Struct_FS, i)
                 Dim FoS As Boolean = Project.LimitSPTClaggingCheckElevation()
 
-                Dim tmp1 As Double = FindMaxTotalLateralStress(Solver, i, FoS, Project.LimitSPTClaggingCheckReturnElevation(Project.Walls(Stage).S(i)))
+                Dim tmp1 As Double = FindMaxTotalLateralStress(Solver, i, FoS, Project.LimitSPTClaggingCheckReturnElevation(Project.Walls(Stage).Stages(i)))
                 Solver.RES.pw4Eff(i) = tmp1
                 Solver.RES.pw4(i) = y * tmp1
                 Solver.RES.VConcrete(i) = MFoot

@@ -89,7 +89,7 @@ Partial Module WallDesign
                 message = "" & stage & " ft"
                 Dim checkElevation As Boolean = section.LimitSPTClaggingCheckElevation()
                 Dim limitElevation As Double
-                limitElevation = section.LimitSPTClaggingCheckReturnElevation(section.Walls(wallIndex).S(stage))
+                limitElevation = section.LimitSPTClaggingCheckReturnElevation(section.Walls(wallIndex).Stages(stage))
                 lateralStress = FindMaxTotalLateralStress(solver, stage, checkElevation, limitElevation)
                 solver.RES.cu(stage) = lateralStress
                 solver.RES.cs(stage) = archWidth * lateralStress

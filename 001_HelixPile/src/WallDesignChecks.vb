@@ -121,7 +121,7 @@ Module WallDesignChecks
       hasElementInput = 0
       Rw = cl1 + LocEx
 
-      SummaryTable(0, Rw) = Summary.Walls(0).S(cl1).Name
+      SummaryTable(0, Rw) = Summary.Walls(0).Stages(cl1).Name
       If Summary.BaseWallIsActive(0, Rw) = 0 Then
         Rw = cl1 + LocEx
         SummaryTable(1, Rw) = ""
@@ -171,7 +171,7 @@ Module WallDesignChecks
           End If
           SummaryTable(2, Rw) = System.Math.Round(Results.RES.MaxSecondaryShear(cl1), 2)
           SummaryTable(15, Rw) = System.Math.Round(Results.RES.LevelPressure(cl1), 2)
-          If Not Summary.Walls(0).S(cl1).UseLongTermConditions Then
+          If Not Summary.Walls(0).Stages(cl1).UseLongTermConditions Then
             SummaryTable(16, Rw) = Summary.Crack_AllowWidth_ShortTerm
           Else
             SummaryTable(16, Rw) = Summary.Crack_AllowWidth_LongTerm

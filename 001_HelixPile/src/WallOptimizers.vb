@@ -45,13 +45,13 @@ Module WallOptimizers
                 For ib = 0 To cs.Walls(nux).nvl.Anchors.GetUpperBound(0)
                     Dim d1l As SegmentGeometry.StageResult
                     d1l = New SegmentGeometry.StageResult()
-                    d1l.SlopeA = cs.Walls(nux).nvl.Anchors(ib).ReturnMinFSrot(cs.Walls(nux).S, False)
-                    d1l.FsSlide = cs.Walls(nux).nvl.Anchors(ib).ReturnMinFSslide(cs.Walls(nux).S, False)
+                    d1l.SlopeA = cs.Walls(nux).nvl.Anchors(ib).ReturnMinFSrot(cs.Walls(nux).Stages, False)
+                    d1l.FsSlide = cs.Walls(nux).nvl.Anchors(ib).ReturnMinFSslide(cs.Walls(nux).Stages, False)
                     RotationFactors.Add(d1l)
                     Dim d1u As SegmentGeometry.StageResult
                     d1u = New SegmentGeometry.StageResult()
-                    d1u.SlopeA = cs.Walls(nux).nvl.Anchors(ib).ReturnMinFSrot(cs.Walls(nux).S, True)
-                    d1u.FsSlide = cs.Walls(nux).nvl.Anchors(ib).ReturnMinFSslide(cs.Walls(nux).S, True)
+                    d1u.SlopeA = cs.Walls(nux).nvl.Anchors(ib).ReturnMinFSrot(cs.Walls(nux).Stages, True)
+                    d1u.FsSlide = cs.Walls(nux).nvl.Anchors(ib).ReturnMinFSslide(cs.Walls(nux).Stages, True)
                     CopeFactors.Add(d1u)
                 Next
             End Sub
@@ -99,19 +99,19 @@ Module WallOptimizers
             rod3.CopeSlideMin = BinaryResources.GetDouble(88)
             rod3.CopeBearingMin = BinaryResources.GetDouble(88)
             rod3.PassBlockResultsFromDS(cc1, nux)
-            Dim nst As Integer = cc1.Walls(nux).b
+            Dim nst As Integer = cc1.Walls(nux).Settings
             For j As Integer = 0 To cc1.GetNumberOfStages
-                If cc1.Walls(nux).S(j).fa Then
-                    If Not cc1.Walls(nux).S(j).EQ_Use Then
+                If cc1.Walls(nux).Stages(j).fa Then
+                    If Not cc1.Walls(nux).Stages(j).EQ_Use Then
                         rod3.HasRotationLimits = True
-                        rod3.RotationMin = Math.Min(rod3.RotationMin, cc1.Walls(nux).S(j).bn)
-                        rod3.SlideMin = Math.Min(rod3.SlideMin, cc1.Walls(nux).S(j).bq)
-                        rod3.FSbear = Math.Min(rod3.FSbear, cc1.Walls(nux).S(j).dd)
+                        rod3.RotationMin = Math.Min(rod3.RotationMin, cc1.Walls(nux).Stages(j).bn)
+                        rod3.SlideMin = Math.Min(rod3.SlideMin, cc1.Walls(nux).Stages(j).bq)
+                        rod3.FSbear = Math.Min(rod3.FSbear, cc1.Walls(nux).Stages(j).dd)
                     Else
                         rod3.HasCopeLimits = True
-                        rod3.CopeRotationMin = Math.Min(rod3.CopeRotationMin, cc1.Walls(nux).S(j).bn)
-                        rod3.CopeSlideMin = Math.Min(rod3.CopeSlideMin, cc1.Walls(nux).S(j).bq)
-                        rod3.CopeBearingMin = Math.Min(rod3.CopeBearingMin, cc1.Walls(nux).S(j).dd)
+                        rod3.CopeRotationMin = Math.Min(rod3.CopeRotationMin, cc1.Walls(nux).Stages(j).bn)
+                        rod3.CopeSlideMin = Math.Min(rod3.CopeSlideMin, cc1.Walls(nux).Stages(j).bq)
+                        rod3.CopeBearingMin = Math.Min(rod3.CopeBearingMin, cc1.Walls(nux).Stages(j).dd)
                     End If
                 End If
             Next

@@ -232,11 +232,11 @@ Partial Friend Module WallStressCalculator
             Dim MirrorU As Boolean = BinaryResources.GetInt(1)
             Select Case WW
                 Case 0
-                    If f.Walls(BinaryResources.GetInt(0)).S(s).DR_Side <= BinaryResources.GetInt(1) Then
+                    If f.Walls(BinaryResources.GetInt(0)).Stages(s).DR_Side <= BinaryResources.GetInt(1) Then
                         MirrorU = BinaryResources.GetInt(0)
                     End If
                 Case BinaryResources.GetInt(0)
-                    If f.Walls(BinaryResources.GetInt(1)).S(s).DR_Side <= BinaryResources.GetInt(1) Then
+                    If f.Walls(BinaryResources.GetInt(1)).Stages(s).DR_Side <= BinaryResources.GetInt(1) Then
                         MirrorU = BinaryResources.GetInt(0)
                     End If
             End Select
@@ -541,11 +541,11 @@ P_410:
         Dim MirrorU As Boolean = BinaryResources.GetInt(1)
         Select Case WW
             Case 0
-                If f.Walls(BinaryResources.GetInt(0)).S(s).DR_Side <= BinaryResources.GetInt(1) Then
+                If f.Walls(BinaryResources.GetInt(0)).Stages(s).DR_Side <= BinaryResources.GetInt(1) Then
                     MirrorU = BinaryResources.GetInt(0)
                 End If
             Case BinaryResources.GetInt(0)
-                If f.Walls(BinaryResources.GetInt(1)).S(s).DR_Side <= BinaryResources.GetInt(1) Then
+                If f.Walls(BinaryResources.GetInt(1)).Stages(s).DR_Side <= BinaryResources.GetInt(1) Then
                     MirrorU = BinaryResources.GetInt(0)
                 End If
         End Select

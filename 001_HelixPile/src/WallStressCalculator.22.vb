@@ -219,26 +219,26 @@ Partial Module WallStressCalculator
         Else
             For j = BinaryResources.GetInt(1) To csect.GetElementUpperBound() Step BinaryResources.GetInt(0)
                 RT_Wall_GetSlabAtZ(asa, csect.ElementLengths(j), slab, p.ProjectInfo.UnitSystem, wall.Fc, wall.FyRebar, wall.Econc, wall.Esteel, p.ProjectInfo)
-                If p.Walls(BinaryResources.GetInt(1)).S(i).UseWallAxial = False Then
+                If p.Walls(BinaryResources.GetInt(1)).Stages(i).UseWallAxial = False Then
                     csect.CapacityNegative(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(1) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
                     csect.CapacityNegative(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(1) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
                     csect.CapacityPositive(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(0) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
                     csect.CapacityPositive(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(0) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
                 End If
-                If p.Walls(BinaryResources.GetInt(1)).S(i).UseWallAxial = True Then
+                If p.Walls(BinaryResources.GetInt(1)).Stages(i).UseWallAxial = True Then
                     csect.CapacityNegative(j, i) = SlabDesign.Mu_RectConc(slab, sawtc(j), BinaryResources.GetInt(0) <> 0, aaba, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb)
                     csect.CapacityPositive(j, i) = SlabDesign.Mu_RectConc(slab, sawtc(j), BinaryResources.GetInt(1) <> 0, aaba, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb)
                 End If
             Next
             For j = BinaryResources.GetInt(1) To csect.GetElementUpperBound() Step BinaryResources.GetInt(0)
                 RT_Wall_GetSlabAtZ(asa, csect.ElementLengths(j), slab, p.ProjectInfo.UnitSystem, wall.Fc, wall.FyRebar, wall.Econc, wall.Esteel, p.ProjectInfo)
-                If p.Walls(BinaryResources.GetInt(1)).S(i).UseWallAxial = False Then
+                If p.Walls(BinaryResources.GetInt(1)).Stages(i).UseWallAxial = False Then
                     csect.CapacityNegative(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(1) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
                     csect.CapacityNegative(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(1) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
                     csect.CapacityPositive(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(0) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
                     csect.CapacityPositive(j, i) = SlabDesign.Mn_Conc_Rect(slab, BinaryResources.GetInt(0) <> 0, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb, aaba)
                 End If
-                If p.Walls(BinaryResources.GetInt(1)).S(i).UseWallAxial = True Then
+                If p.Walls(BinaryResources.GetInt(1)).Stages(i).UseWallAxial = True Then
                     If wall.Diaphragm(BinaryResources.GetInt(1)).Type = Diaphragm.TypeOfDiaphragm.ElasticFrameMesh Then
                         csect.CapacityNegative(j, i) = SlabDesign.Mu_RectConc(slab, sawtc(j), BinaryResources.GetInt(0) <> 0, aaba, SlabDesign.MaterialCodes(p.ConcCodeIndex).Fb)
                     End If
@@ -378,7 +378,7 @@ Partial Module WallStressCalculator
             Dim Mcd = Bm * csect.Moment(j, i)
             Dim P33 = Bte * n
             Dim p3 = Bte * csect.Pressure(j, i)
-            simgaa = v2 * SlabDesign.Vconc_Cap_Rect(slab, V3, vp, Mcd, P33, p3, p.Walls(BinaryResources.GetInt(1)).S(i).UseWallAxial, BinaryResources.GetInt(1) <> 0)
+            simgaa = v2 * SlabDesign.Vconc_Cap_Rect(slab, V3, vp, Mcd, P33, p3, p.Walls(BinaryResources.GetInt(1)).Stages(i).UseWallAxial, BinaryResources.GetInt(1) <> 0)
             csect.ReserveRatioPositive(j, i) = simgaa
             csect.ReserveRatioNegative(j, i) = simgaa
         Next

@@ -23,10 +23,10 @@ Partial Module WallStressCalculator
         Dim _Fb = SlabDesign.MaterialCodes(TheDesignSection.ConcCodeIndex).AllowBending
         FieldStress(0) = TheDesignSection.ReturnWallFS_STR(TopWallStation)
         FieldStress2(0) = TheDesignSection.ReturnWallFS_STR(BottomWallStation)
-        PuMu(0).MomentX = (Math.Abs(TheSolution.RES.M(TopLocation, TopWallStation)))
-        PuMu(0).AxialForce = (TheSolution.RES.P(TopLocation, TopWallStation))
-        PuMu2(0).MomentX = (Math.Abs(TheSolution.RES.M(BottomLocation, BottomWallStation)))
-        PuMu2(0).AxialForce = (TheSolution.RES.P(BottomLocation, BottomWallStation))
+        PuMu(0).MomentX = (Math.Abs(TheSolution.RES.Moment(TopLocation, TopWallStation)))
+        PuMu(0).AxialForce = (TheSolution.RES.Pressure(TopLocation, TopWallStation))
+        PuMu2(0).MomentX = (Math.Abs(TheSolution.RES.Moment(BottomLocation, BottomWallStation)))
+        PuMu2(0).AxialForce = (TheSolution.RES.Pressure(BottomLocation, BottomWallStation))
         _DesignSection.Kx = (BinaryResources.GetDouble(9))
         _DesignSection.Ky = (BinaryResources.GetDouble(9))
         _DesignSection.FlexuralCapacity = (BinaryResources.GetDouble(9))
@@ -138,7 +138,7 @@ Partial Module WallStressCalculator
             Dim myDS As SummaryTableBuilder.DesignSection = MyWalls(LinkWall.ItemId)
             Dim MyWall As Integer = LinkWall.StartValue
             For STAGEindex As Integer = 0 To myDS.GetNumberOfStages
-                If myDS.Walls(MyWall).S(STAGEindex).IsActive Then
+                If myDS.Walls(MyWall).Stages(STAGEindex).IsActive Then
                     Dim fs As Double = myDS.ReturnWallFS_STR(STAGEindex)
                     RTminHeelSlabP = Math.Max(RTminHeelSlabP, myDS.Walls(MyWall).RetainingWall.Deflections2(STAGEindex) * fs)
                     RTmaxToeSlabMx = Math.Max(RTmaxToeSlabMx, myDS.Walls(MyWall).RetainingWall.ActiveForces(STAGEindex) * fs)

@@ -83,7 +83,7 @@ Partial Module WallStressCalculator
             Dim offsetX As Double = 0
             If levelIndex < 0 = False And Not project Is Nothing Then offsetX = project.Walls(levelIndex).MyWall.X
             If Not project Is Nothing And levelIndex < 0 = False Then
-                If project.Walls(levelIndex).S(stageIndex).fa Then
+                If project.Walls(levelIndex).Stages(stageIndex).fa Then
                     Draw_RetainingWallInfillZones(gr, grid, X0, Y0, wall, showDimensions, yLimit1, yLimit2, stageIndex, offsetX, soils, project, levelIndex)
                 End If
             Else
@@ -112,7 +112,7 @@ Partial Module WallStressCalculator
         Dim wY As Double
         'get the water level once
         If Not project Is Nothing Then
-            wY = Math.Min(project.Walls(levelIndex).S(stageIndex).c.Z, project.Walls(levelIndex).S(stageIndex).c.a)
+            wY = Math.Min(project.Walls(levelIndex).Stages(stageIndex).c.Z, project.Walls(levelIndex).Stages(stageIndex).c.a)
         End If
 
 
@@ -167,8 +167,8 @@ Partial Module WallStressCalculator
                         gr.DrawRectangle(Pens.Black, R3)
                         'draw water level if it exists
                         If Not project Is Nothing Then
-                            If project.Walls(0).S(stageIndex).c.f Then
-                                wY = Y_water(stageIndex, project.Walls(0).S(stageIndex).c, 0.5 * (crossings(bu) + crossings(bu + 1)), project.Walls(levelIndex).MyWall.X)
+                            If project.Walls(0).Stages(stageIndex).c.f Then
+                                wY = Y_water(stageIndex, project.Walls(0).Stages(stageIndex).c, 0.5 * (crossings(bu) + crossings(bu + 1)), project.Walls(levelIndex).MyWall.X)
                             End If
                             If wY <= eFill = True And wY > Bot1 Then
                                 Dim waterY = CInt(Y0 + (grid.Ymax - wY) * grid.YScale)

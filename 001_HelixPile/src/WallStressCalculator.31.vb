@@ -42,7 +42,7 @@ Partial Module WallStressCalculator
 
         StartOY = G + (D.Ymax - Qwm) * ky
 
-        FinX = F + (K.Walls(I).S(0).GetRightXLimit() - K.Walls(I).S(0).LeftSurface(0).X) * kx
+        FinX = F + (K.Walls(I).Stages(0).GetRightXLimit() - K.Walls(I).Stages(0).LeftSurface(0).X) * kx
 
 
         If H = True AndAlso K.GetNumberOfWalls() > 0 Then
@@ -123,7 +123,7 @@ Partial Module WallStressCalculator
             ReDim Preserve C(NalanSayi)
             For CST = 0 To NalanSayi Step 1
                 For t = Hhj To HALLS Step 1
-                    If K.Walls(t).S(B).fb Then
+                    If K.Walls(t).Stages(B).fb Then
                         Select Case E(CST)
                             Case 0
 
@@ -158,44 +158,44 @@ Partial Module WallStressCalculator
                                     End If
                                 End If
 
-                                For Y = 0 To K.Walls(t).b.Nd()
+                                For Y = 0 To K.Walls(t).Settings.Nd()
                                     If UnitConversions.MemberFlags(0) = True Then
-                                        zm1 = K.Walls(t).b.ak(Y).R(B)
+                                        zm1 = K.Walls(t).Settings.ak(Y).R(B)
                                         _Max = System.Math.Max(zm1, _Max)
 
-                                        zm1 = K.Walls(t).b.al(Y).R(B)
+                                        zm1 = K.Walls(t).Settings.al(Y).R(B)
                                         _Max = System.Math.Max(zm1, _Max)
 
-                                        zm2 = K.Walls(t).b.am(Y).R(B)
+                                        zm2 = K.Walls(t).Settings.am(Y).R(B)
                                         _Min = Math.Max(zm2, _Min)
 
-                                        zm2 = K.Walls(t).b.ao(Y).R(B)
+                                        zm2 = K.Walls(t).Settings.ao(Y).R(B)
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                     If UnitConversions.MemberFlags(1) = True Then
-                                        zm1 = K.Walls(t).b.t(Y, B)
+                                        zm1 = K.Walls(t).Settings.t(Y, B)
                                         _Max = System.Math.Max(zm1, _Max)
 
-                                        zm2 = K.Walls(t).b.u(Y, B)
+                                        zm2 = K.Walls(t).Settings.u(Y, B)
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                     If UnitConversions.MemberFlags(2) = True Then
-                                        zm1 = K.Walls(t).b.v(Y, B)
+                                        zm1 = K.Walls(t).Settings.v(Y, B)
                                         _Max = System.Math.Max(zm1, _Max)
 
-                                        zm2 = K.Walls(t).b.nra(Y, B)
+                                        zm2 = K.Walls(t).Settings.nra(Y, B)
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                     If UnitConversions.MemberFlags(BinaryResources.GetInt(17)) = True Then
-                                        zm1 = K.Walls(t).b.o(Y, B)
+                                        zm1 = K.Walls(t).Settings.o(Y, B)
                                         _Max = System.Math.Max(zm1, _Max)
 
-                                        zm2 = K.Walls(t).b.p(Y, B)
+                                        zm2 = K.Walls(t).Settings.p(Y, B)
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                     If UnitConversions.MemberFlags(BinaryResources.GetInt(18)) = True Then
-                                        zm1 = K.Walls(t).b.k(Y, B)
-                                        zm2 = K.Walls(t).b.l(Y, B)
+                                        zm1 = K.Walls(t).Settings.k(Y, B)
+                                        zm2 = K.Walls(t).Settings.l(Y, B)
 
                                         _Max = Math.Max((System.Math.Abs(-zm1)), _Max)
                                         _Max = Math.Max((System.Math.Abs(-zm2)), _Max)
@@ -204,8 +204,8 @@ Partial Module WallStressCalculator
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                     If UnitConversions.MemberFlags(BinaryResources.GetInt(69)) = True Then
-                                        zm1 = K.Walls(t).b.ac(Y, B)
-                                        zm2 = K.Walls(t).b.ad(Y, B)
+                                        zm1 = K.Walls(t).Settings.ac(Y, B)
+                                        zm2 = K.Walls(t).Settings.ad(Y, B)
 
                                         _Max = Math.Max(Math.Abs(-zm1), _Max)
                                         _Max = Math.Max(Math.Abs(-zm2), _Max)
@@ -214,22 +214,22 @@ Partial Module WallStressCalculator
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                     If UnitConversions.MemberFlags(BinaryResources.GetInt(262)) = True Then
-                                        zm1 = K.Walls(t).b.nrc(Y, B)
+                                        zm1 = K.Walls(t).Settings.nrc(Y, B)
                                         _Max = Math.Min(zm1, _Max)
 
-                                        zm2 = K.Walls(t).b.nrc(Y, B)
+                                        zm2 = K.Walls(t).Settings.nrc(Y, B)
                                         _Min = Math.Max(zm2, _Min)
 
-                                        zm1 = K.Walls(t).b.z(Y, B)
+                                        zm1 = K.Walls(t).Settings.z(Y, B)
                                         _Max = Math.Min(zm1, _Max)
 
-                                        zm2 = K.Walls(t).b.z(Y, B)
+                                        zm2 = K.Walls(t).Settings.z(Y, B)
                                         _Min = Math.Max(zm2, _Min)
                                     End If
                                 Next
 
                                 If K.Walls(t).MyWall.UseRT_Wall Then
-                                    a3 = Set_RT_Wall_ResultScale(B, K.Walls(t).nvl, K.Walls(t).S(B), D, J, _Min, RightWall, CXOX, ISIPUNY)
+                                    a3 = Set_RT_Wall_ResultScale(B, K.Walls(t).nvl, K.Walls(t).Stages(B), D, J, _Min, RightWall, CXOX, ISIPUNY)
                                     a3 = Math.Abs(a3)
                                     _Max = -_Min
                                 End If
@@ -267,23 +267,23 @@ Partial Module WallStressCalculator
                                 End If
                                 C(CST).AutoScale = True
 
-                                For Y = 0 To K.Walls(t).b.Nd()
-                                    zm1 = -((K.Walls(t).b.RES.M(Y, B) / K.Walls(t).b.S))
+                                For Y = 0 To K.Walls(t).Settings.Nd()
+                                    zm1 = -((K.Walls(t).Settings.RES.M(Y, B) / K.Walls(t).Settings.S))
                                     _Max = Math.Min(zm1, _Max)
 
                                     If UnitConversions.ForceRecalc = True Then
                                         If K.Walls(t).nvl.Type <> WallNVLType._mesh_based Then
-                                            _Max = Math.Min(_Max, ((-K.Walls(t).b.RES.d(Y, B) / K.Walls(t).b.S)))
+                                            _Max = Math.Min(_Max, ((-K.Walls(t).Settings.RES.d(Y, B) / K.Walls(t).Settings.S)))
                                             _Min = Math.Max(zm1, _Min)
-                                            _Min = Math.Max(_Min, ((K.Walls(t).b.RES.e(Y, B) / K.Walls(t).b.S)))
+                                            _Min = Math.Max(_Min, ((K.Walls(t).Settings.RES.e(Y, B) / K.Walls(t).Settings.S)))
                                         End If
                                     End If
                                 Next
 
 
                                 If UnitConversions.IsMetric = True Then
-                                    _Max = (-K.Walls(t).b.RES.ar / K.Walls(t).b.S)
-                                    _Min = (-K.Walls(t).b.RES.[as] / K.Walls(t).b.S)
+                                    _Max = (-K.Walls(t).Settings.RES.ar / K.Walls(t).Settings.S)
+                                    _Min = (-K.Walls(t).Settings.RES.[as] / K.Walls(t).Settings.S)
                                 End If
 
                                 If UnitConversions.StageCount <> 0 Then
@@ -312,31 +312,31 @@ Partial Module WallStressCalculator
                                     End Select
                                 End If
 
-                                zm1 = K.Walls(t).b.RES.cy(B) / K.Walls(t).b.S
+                                zm1 = K.Walls(t).Settings.RES.cy(B) / K.Walls(t).Settings.S
                                 _Max = Math.Min(zm1, _Max)
                                 _Min = Math.Max(zm1, _Min)
 
-                                zm2 = K.Walls(t).b.RES.cz(B) / K.Walls(t).b.S
+                                zm2 = K.Walls(t).Settings.RES.cz(B) / K.Walls(t).Settings.S
                                 _Max = Math.Min(zm2, _Max)
                                 _Min = Math.Max(zm2, _Min)
 
                                 If UnitConversions.IsMetric = True Then
-                                    _Min = Math.Max(_Min, K.Walls(t).b.RES.ay / K.Walls(t).b.S)
-                                    _Max = Math.Min(_Max, K.Walls(t).b.RES.ax / K.Walls(t).b.S)
+                                    _Min = Math.Max(_Min, K.Walls(t).Settings.RES.ay / K.Walls(t).Settings.S)
+                                    _Max = Math.Min(_Max, K.Walls(t).Settings.RES.ax / K.Walls(t).Settings.S)
                                 End If
 
                                 If UnitConversions.IsSolving = True Then
-                                    _Min = Math.Max(_Min, K.Walls(t).b.RES.an / K.Walls(t).b.S)
-                                    _Max = Math.Min(_Max, K.Walls(t).b.RES.ao / K.Walls(t).b.S)
+                                    _Min = Math.Max(_Min, K.Walls(t).Settings.RES.an / K.Walls(t).Settings.S)
+                                    _Max = Math.Min(_Max, K.Walls(t).Settings.RES.ao / K.Walls(t).Settings.S)
                                 End If
 
                                 If UnitConversions.UseLiveUpdate = True Then
                                     If K.Walls(t).nvl.Type <> WallNVLType._mesh_based Then
-                                        For Y = 0 To K.Walls(t).b.RES.f.GetUpperBound(0)
-                                            If Not Double.IsNaN(K.Walls(t).b.RES.f(Y, B)) Then
-                                                _Max = Math.Min(_Max, ((-K.Walls(t).b.RES.f(Y, B) / K.Walls(t).b.S)))
+                                        For Y = 0 To K.Walls(t).Settings.RES.f.GetUpperBound(0)
+                                            If Not Double.IsNaN(K.Walls(t).Settings.RES.f(Y, B)) Then
+                                                _Max = Math.Min(_Max, ((-K.Walls(t).Settings.RES.f(Y, B) / K.Walls(t).Settings.S)))
                                                 _Min = Math.Max(zm1, _Min)
-                                                _Min = Math.Max(_Min, ((K.Walls(t).b.RES.g(Y, B) / K.Walls(t).b.S)))
+                                                _Min = Math.Max(_Min, ((K.Walls(t).Settings.RES.g(Y, B) / K.Walls(t).Settings.S)))
                                             End If
                                         Next
                                     End If
@@ -367,8 +367,8 @@ Partial Module WallStressCalculator
                                     End Select
                                 End If
 
-                                For Y = 0 To K.Walls(t).b.dx.GetUpperBound(0)
-                                    zm1 = K.Walls(t).b.dx(Y, B)
+                                For Y = 0 To K.Walls(t).Settings.dx.GetUpperBound(0)
+                                    zm1 = K.Walls(t).Settings.dx(Y, B)
                                     _Max = Math.Min(zm1, _Max)
                                     _Min = Math.Max(zm1, _Min)
                                 Next
@@ -422,31 +422,31 @@ Partial Module WallStressCalculator
 
                                 End If
 
-                                zm1 = K.Walls(t).b.RES.t(B) / K.Walls(t).b.S
+                                zm1 = K.Walls(t).Settings.RES.t(B) / K.Walls(t).Settings.S
 
                                 _Max = Math.Min(zm1, _Max)
-                                zm2 = K.Walls(t).b.RES.s(B) / K.Walls(t).b.S
+                                zm2 = K.Walls(t).Settings.RES.s(B) / K.Walls(t).Settings.S
                                 _Min = Math.Max(zm2, _Min)
 
 
-                                _Max = Math.Min(K.Walls(t).b.RES.v(B), _Max)
-                                _Min = Math.Max(K.Walls(t).b.RES.u(B), _Min)
+                                _Max = Math.Min(K.Walls(t).Settings.RES.v(B), _Max)
+                                _Min = Math.Max(K.Walls(t).Settings.RES.u(B), _Min)
 
                                 If UnitConversions.IsMetric = True Then
 
-                                    _Min = K.Walls(t).b.RES.Pmax / K.Walls(t).b.S
-                                    _Max = K.Walls(t).b.RES.ae / K.Walls(t).b.S
+                                    _Min = K.Walls(t).Settings.RES.Pmax / K.Walls(t).Settings.S
+                                    _Max = K.Walls(t).Settings.RES.ae / K.Walls(t).Settings.S
 
                                     If UnitConversions.MemberFlags(BinaryResources.GetInt(80)) And K.ShapeType = WallShapeTypes._With_BoundaryElement Then
-                                        _Min = Math.Max(K.Walls(t).b.RES.aa, _Min)
-                                        _Max = Math.Min(K.Walls(t).b.RES.ab, _Max)
+                                        _Min = Math.Max(K.Walls(t).Settings.RES.aa, _Min)
+                                        _Max = Math.Min(K.Walls(t).Settings.RES.ab, _Max)
                                     End If
                                 End If
 
-                                If K.Walls(t).S(B).fo Then
+                                If K.Walls(t).Stages(B).fo Then
 
-                                    _Min = System.Math.Max(_Min, K.Walls(t).b.bb(K.Walls(t).b.bb.GetUpperBound(0), B) / K.Walls(t).b.S)
-                                    _Max = System.Math.Min(_Max, -K.Walls(t).b.bd(0, B) / K.Walls(t).b.S)
+                                    _Min = System.Math.Max(_Min, K.Walls(t).Settings.bb(K.Walls(t).Settings.bb.GetUpperBound(0), B) / K.Walls(t).Settings.S)
+                                    _Max = System.Math.Min(_Max, -K.Walls(t).Settings.bd(0, B) / K.Walls(t).Settings.S)
 
                                 End If
 
@@ -557,7 +557,7 @@ Partial Module WallStressCalculator
 
                         Try
 
-                            Dim zM4 As Integer = F + ((K.Walls(I).S(B).LeftSurface(0).X - QW_Origin) * D.XScale)
+                            Dim zM4 As Integer = F + ((K.Walls(I).Stages(B).LeftSurface(0).X - QW_Origin) * D.XScale)
                             a1 = (StartOX - zM4) / System.Math.Abs(_Max)
                             a2 = System.Math.Abs(FinX - StartOX) / System.Math.Abs(_Min)
 

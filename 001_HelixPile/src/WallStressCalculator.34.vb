@@ -217,7 +217,7 @@ Partial Friend Module WallStressCalculator
         jj = -1
         For i = 2 To lenTableColumn + 2
             jj += 1
-            table1(i, 0) = jj & ")" & section.Walls(0).S(jj).Name
+            table1(i, 0) = jj & ")" & section.Walls(0).Stages(jj).Name
             table1(i, 1) = CStr(System.Math.Round(ReStable.Analysis.SeriesR(jj), 3))
             table1(i, 2) = CStr(System.Math.Round(ReStable.Analysis.SeriesAf(jj), 3))
             table1(i, 3) = CStr(System.Math.Round(ReStable.Analysis.SeriesAt(jj), 3))
@@ -230,7 +230,7 @@ Partial Friend Module WallStressCalculator
             table1(i, 10) = CStr(System.Math.Round(ReStable.Analysis.SeriesCl(jj), 3))
             table1(i, 11) = CStr(System.Math.Round(ReStable.Analysis.FSbear(jj), 3))
 
-            table2(i, 0) = jj & ")" & section.Walls(0).S(jj).Name
+            table2(i, 0) = jj & ")" & section.Walls(0).Stages(jj).Name
             table2(i, 1) = CStr(System.Math.Round(ReStable.Analysis.SeriesCd(jj), 3))
             table2(i, 2) = CStr(System.Math.Round(ReStable.Analysis.SeriesCe(jj), 3))
             table2(i, 3) = CStr(System.Math.Round(ReStable.Analysis.SeriesCf(jj), 3))
@@ -371,7 +371,7 @@ Partial Friend Module WallStressCalculator
         For k = 0 To FinalRowNum
             Scawwe += 1
 
-            File(0, Scawwe) = r.Walls(0).S(k).Name
+            File(0, Scawwe) = r.Walls(0).Stages(k).Name
             File(1, Scawwe) = CStr(System.Math.Round(WallsResult.ActiveForces(k), u.Flags))
             File(2, Scawwe) = CStr(System.Math.Round(WallsResult.Moments(k), u.Flags))
             File(3, Scawwe) = CStr(System.Math.Round(WallsResult.Forces(k), u.Flags))

@@ -76,9 +76,9 @@ generateExcel:
         Dim waterStage As Integer
 
         Dim ELw As Double
-        ELw = Water_EL(i, ssX.X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
+        ELw = Water_EL(i, ssX.X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).Stages(i))
         Dim ELwBack As Double
-        ELwBack = Water_EL(i, ourEQ.RightSurface(BinaryResources.GetInt(1)).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
+        ELwBack = Water_EL(i, ourEQ.RightSurface(BinaryResources.GetInt(1)).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).Stages(i))
         Dim EQ_X2 As Double = ourEQ.LeftSurface(ourEQ.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).Y
         Dim EQ_YBack As Double = ourEQ.RightSurface(BinaryResources.GetInt(1)).Y
         For j As Integer = BinaryResources.GetInt(1) To u
@@ -120,8 +120,8 @@ generateExcel:
         Dim elb As Double = D.NodeY(BinaryResources.GetInt(1))
         Dim waterStage As Integer
 
-        Dim ELw As Double = Water_EL(i, ourEQ.LeftSurface(ourEQ.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
-        Dim ELwBack As Double = Water_EL(i, ourEQ.RightSurface(BinaryResources.GetInt(1)).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
+        Dim ELw As Double = Water_EL(i, ourEQ.LeftSurface(ourEQ.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).Stages(i))
+        Dim ELwBack As Double = Water_EL(i, ourEQ.RightSurface(BinaryResources.GetInt(1)).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).Stages(i))
 
         If ELw = ELwBack Then
             CALC_RT_WALL_TidalUpliftAndMoment = BinaryResources.GetDouble(8)
@@ -147,7 +147,7 @@ fineeee:
             xuii = D.NodeX(BinaryResources.GetInt(1)) + BinaryResources.GetDouble(11) * H / BinaryResources.GetDouble(43)
         End If
 
-        CALC_RT_WALL_TidalUpliftAndMoment = (BinaryResources.GetDouble(17) * (dh1 + dh2) * H * hw.Walls(BinaryResources.GetInt(1)).c.g * hw.ProjectInfo.v)
+        CALC_RT_WALL_TidalUpliftAndMoment = (BinaryResources.GetDouble(17) * (dh1 + dh2) * H * hw.Walls(BinaryResources.GetInt(1)).GroundWater.g * hw.ProjectInfo.v)
         momuplift = Math.Abs(ELvt - xuii) * CALC_RT_WALL_TidalUpliftAndMoment
 
     End Function
@@ -156,13 +156,13 @@ fineeee:
 
         Dim elb As Double = D.NodeY(BinaryResources.GetInt(1))
         Dim waterStage As Integer
-        Dim ELw As Double = Water_EL(i, ourEQ.LeftSurface(ourEQ.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
-        Dim ELwBack As Double = Water_EL(i, ourEQ.RightSurface(BinaryResources.GetInt(1)).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).S(i))
+        Dim ELw As Double = Water_EL(i, ourEQ.LeftSurface(ourEQ.LeftSurface.GetUpperBound(BinaryResources.GetInt(1))).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).Stages(i))
+        Dim ELwBack As Double = Water_EL(i, ourEQ.RightSurface(BinaryResources.GetInt(1)).X, hw, waterStage, hw.Walls(BinaryResources.GetInt(1)).Stages(i))
         If ELw = ELwBack Then Exit Sub
 
 
-        Dim h1 As Double = Math.Max(ELw - elb, BinaryResources.GetDouble(8)) * hw.Walls(BinaryResources.GetInt(1)).c.g * hw.ProjectInfo.v
-        Dim h2 As Double = Math.Max(ELwBack - elb, BinaryResources.GetDouble(8)) * hw.Walls(BinaryResources.GetInt(1)).c.g * hw.ProjectInfo.v
+        Dim h1 As Double = Math.Max(ELw - elb, BinaryResources.GetDouble(8)) * hw.Walls(BinaryResources.GetInt(1)).GroundWater.g * hw.ProjectInfo.v
+        Dim h2 As Double = Math.Max(ELwBack - elb, BinaryResources.GetDouble(8)) * hw.Walls(BinaryResources.GetInt(1)).GroundWater.g * hw.ProjectInfo.v
 
         If h1 = BinaryResources.GetDouble(8) And h2 = BinaryResources.GetDouble(8) Then Exit Sub
 

@@ -335,7 +335,7 @@ Partial Module WallStressCalculator
             x0 = LineSegments(kBearingPTonDirtJump).xp(kNode)
             x1 = LineSegments(kBearingPTonDirtJump).yp(kNode)
 
-            Dim hi As Double = FlowBoundaryHelpers.Water_EL(Ni, x0, Para, dBrearingFace, Para.Walls(0).S(Ni))
+            Dim hi As Double = FlowBoundaryHelpers.Water_EL(Ni, x0, Para, dBrearingFace, Para.Walls(0).Stages(Ni))
             BP = hi - x1
             If BP < 0 Then Exit Sub
 
@@ -373,7 +373,7 @@ Partial Module WallStressCalculator
             x0 = LineSegments(kBearingPTonDirtJump).xp(kNode)
             x1 = LineSegments(kBearingPTonDirtJump).yp(kNode)
 
-            Dim hi As Double = FlowBoundaryHelpers.Water_EL(Ni, x0, Para, dBrearingFace, Para.Walls(0).S(Ni))
+            Dim hi As Double = FlowBoundaryHelpers.Water_EL(Ni, x0, Para, dBrearingFace, Para.Walls(0).Stages(Ni))
             BP = hi - x1
             If BP < 0 Then Exit Sub
 

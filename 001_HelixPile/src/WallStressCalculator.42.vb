@@ -234,7 +234,7 @@ Partial Module WallStressCalculator
                 Profile.gt(idx) = SP.UnitWeightTotal
                 Profile.v(idx) = SP.PoissonRatio
 
-                FlowBoundaryHelpers.Water_EL(LeftOrRightPoint, l, Profile.xp(idx), I.MyWall(Coder).X, I.Walls(BinaryResources.GetInt(1)).S(LeftOrRightPoint))
+                FlowBoundaryHelpers.Water_EL(LeftOrRightPoint, l, Profile.xp(idx), I.MyWall(Coder).X, I.Walls(BinaryResources.GetInt(1)).Stages(LeftOrRightPoint))
                 Profile.up(idx, LeftOrRightPoint) = FlowBoundaryHelpers.Water_UatXYZ(LeftOrRightPoint, l, I.MyWall(Coder), Fw, Fw, Profile.xp(idx), Profile.yp(idx), BinaryResources.GetDouble(8), I.ProjectInfo.UnitSystem, I.ProjectInfo, I, GWC, S)
                 Profile.sve(idx, LeftOrRightPoint) = SurfaceCalculations.SVE_QUICK(LeftOrRightPoint, Profile.xp(idx), Profile.yp(idx), Boring, DS, I, BinaryResources.GetInt(1) <> 0, f, S)
 
@@ -328,7 +328,7 @@ Partial Module WallStressCalculator
                                 WCi = Lst(Lst.Count - BinaryResources.GetInt(0))
                             End If
                         End If
-                        Dim qx As Double = SummaryTableBuilder.Calculate_SX3D_AtPoint(LeftOrRightPoint, S.FoundationElements, S.Footings, I.LineLoads, I.Surcharges, Profile.xp(idx), I.MyWall(WCi).Y, Profile.yp(idx), Profile.v(idx), I.Walls(WCi).S(LeftOrRightPoint), I.MyWall(WCi), I, IsForShoring, SlopeAngle, f, FeaMode, PermIndex, Consolidated, DesignFS, BinaryResources.GetInt(1) <> 0, Flag, S, BinaryResources.GetInt(1))
+                        Dim qx As Double = SummaryTableBuilder.Calculate_SX3D_AtPoint(LeftOrRightPoint, S.FoundationElements, S.Footings, I.LineLoads, I.Surcharges, Profile.xp(idx), I.MyWall(WCi).Y, Profile.yp(idx), Profile.v(idx), I.Walls(WCi).Stages(LeftOrRightPoint), I.MyWall(WCi), I, IsForShoring, SlopeAngle, f, FeaMode, PermIndex, Consolidated, DesignFS, BinaryResources.GetInt(1) <> 0, Flag, S, BinaryResources.GetInt(1))
                         qx = Math.Max(-qx * LoadFactor, BinaryResources.GetDouble(8))
                         Profile.qx(idx, LeftOrRightPoint) = qx
                     Next

@@ -437,7 +437,7 @@ solver.RES.EL(i + 1), solver.ActiveSpringsA(i + 1).R(stageIndex))
 
                                     ' This reads section.Walls(0), so the section needs at least
                                     ' one wall.
-                                    d1 = FlowBoundaryHelpers.Water_EL(stageIndex, options, wall.LineSegments(i).xp(j), retWall.X, section.Walls(0).S(stageIndex))
+                                    d1 = FlowBoundaryHelpers.Water_EL(stageIndex, options, wall.LineSegments(i).xp(j), retWall.X, section.Walls(0).Stages(stageIndex))
                                     u1 = wall.LineSegments(i).up(j, stageIndex)
                                     ' svt is read right after SVE, so keep this call before the
                                     ' subtraction.

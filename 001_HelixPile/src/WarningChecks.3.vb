@@ -7,9 +7,9 @@ Partial Friend Module WarningChecks
             Dim bottomLevel, retainedHeight, checkValue As Double
             Dim warningIndex As Integer
             For stage = BinaryResources.GetInt(1) To section.GetNumberOfStages() Step BinaryResources.GetInt(0)
-                lastPoint = section.Walls(BinaryResources.GetInt(1)).S(stage).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
-                Dim topLevel As Double = Math.Max(Math.Max(section.Walls(BinaryResources.GetInt(1)).S(stage).LeftSurface(lastPoint).Y, section.Walls(BinaryResources.GetInt(1)).S(stage).RightSurface(BinaryResources.GetInt(1)).Y), section.Walls(BinaryResources.GetInt(1)).MyWall.Top)
-                bottomLevel = Math.Min(section.Walls(BinaryResources.GetInt(1)).S(stage).LeftSurface(lastPoint).Y, section.Walls(BinaryResources.GetInt(1)).S(stage).RightSurface(BinaryResources.GetInt(1)).Y)
+                lastPoint = section.Walls(BinaryResources.GetInt(1)).Stages(stage).LeftSurface.GetUpperBound(BinaryResources.GetInt(1))
+                Dim topLevel As Double = Math.Max(Math.Max(section.Walls(BinaryResources.GetInt(1)).Stages(stage).LeftSurface(lastPoint).Y, section.Walls(BinaryResources.GetInt(1)).Stages(stage).RightSurface(BinaryResources.GetInt(1)).Y), section.Walls(BinaryResources.GetInt(1)).MyWall.Top)
+                bottomLevel = Math.Min(section.Walls(BinaryResources.GetInt(1)).Stages(stage).LeftSurface(lastPoint).Y, section.Walls(BinaryResources.GetInt(1)).Stages(stage).RightSurface(BinaryResources.GetInt(1)).Y)
                 bottomLevel = Math.Min(bottomLevel, section.Walls(BinaryResources.GetInt(1)).MyWall.Top)
                 retainedHeight = topLevel - bottomLevel
                 retainedHeight = Math.Max(retainedHeight, BinaryResources.GetDouble(8))
@@ -32,8 +32,8 @@ Partial Friend Module WarningChecks
                 End If
 
                 If section.UseRightWall Then
-                    Dim rightTopLevel As Double = Math.Max(Math.Max(section.Walls(BinaryResources.GetInt(0)).S(stage).LeftSurface(lastPoint).Y, section.Walls(BinaryResources.GetInt(0)).S(stage).RightSurface(BinaryResources.GetInt(1)).Y), section.Walls(BinaryResources.GetInt(0)).MyWall.Top)
-                    bottomLevel = Math.Min(section.Walls(BinaryResources.GetInt(0)).S(stage).LeftSurface(lastPoint).Y, section.Walls(BinaryResources.GetInt(0)).S(stage).RightSurface(BinaryResources.GetInt(1)).Y)
+                    Dim rightTopLevel As Double = Math.Max(Math.Max(section.Walls(BinaryResources.GetInt(0)).Stages(stage).LeftSurface(lastPoint).Y, section.Walls(BinaryResources.GetInt(0)).Stages(stage).RightSurface(BinaryResources.GetInt(1)).Y), section.Walls(BinaryResources.GetInt(0)).MyWall.Top)
+                    bottomLevel = Math.Min(section.Walls(BinaryResources.GetInt(0)).Stages(stage).LeftSurface(lastPoint).Y, section.Walls(BinaryResources.GetInt(0)).Stages(stage).RightSurface(BinaryResources.GetInt(1)).Y)
                     bottomLevel = Math.Min(bottomLevel, section.Walls(BinaryResources.GetInt(0)).MyWall.Top)
                     retainedHeight = rightTopLevel - bottomLevel
                     retainedHeight = Math.Max(retainedHeight, BinaryResources.GetDouble(8))
@@ -91,7 +91,7 @@ Partial Friend Module WarningChecks
         End Select
 
         For stage As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages() Step BinaryResources.GetInt(0)
-            If section.Walls(BinaryResources.GetInt(1)).S(stage).UseWallFRP And leftFrictionFlagged Then
+            If section.Walls(BinaryResources.GetInt(1)).Stages(stage).UseWallFRP And leftFrictionFlagged Then
                 standardWarnings(warningIndex).AddFromStandardWarning(warnings, standardWarnings(warningIndex), warningCount, BinaryResources.GetInt(1), stage, stage, TextDecoder.Decode("", 62925), frictionValue, TextDecoder.Decode("", 60326))
             End If
         Next
@@ -122,7 +122,7 @@ Partial Friend Module WarningChecks
             End Select
 
             For stage As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages() Step BinaryResources.GetInt(0)
-                If section.Walls(BinaryResources.GetInt(0)).S(stage).UseWallFRP And rightFrictionFlagged Then
+                If section.Walls(BinaryResources.GetInt(0)).Stages(stage).UseWallFRP And rightFrictionFlagged Then
                     standardWarnings(warningIndex).AddFromStandardWarning(warnings, standardWarnings(warningIndex), warningCount, BinaryResources.GetInt(0), stage, stage, TextDecoder.Decode("", 57666), frictionValue, TextDecoder.Decode("", 60023))
                 End If
             Next

@@ -83,19 +83,19 @@ Partial Module WarningChecks
         Try
             For i = 1 To design.GetNumberOfStages
 
-                k_2 = design.Walls(1).S(i).LeftSurface.GetUpperBound(0)
+                k_2 = design.Walls(1).Stages(i).LeftSurface.GetUpperBound(0)
                 'Wall No 1
-                H_max = Math.Max(design.Walls(1).S(i).LeftSurface(k_2).Y, design.Walls(1).S(i).RightSurface(1).Y)
+                H_max = Math.Max(design.Walls(1).Stages(i).LeftSurface(k_2).Y, design.Walls(1).Stages(i).RightSurface(1).Y)
                 H_max = Math.Max(H_max, design.Walls(1).MyWall.Top)
 
-                H_min = Math.Min(design.Walls(1).S(i).LeftSurface(k_2).Y, design.Walls(1).S(i).RightSurface(1).Y)
+                H_min = Math.Min(design.Walls(1).Stages(i).LeftSurface(k_2).Y, design.Walls(1).Stages(i).RightSurface(1).Y)
                 H_min = Math.Min(H_min, design.Walls(1).MyWall.Top)
 
                 Hs = H_max - H_min
                 Hs = Math.Max(Hs, 0.1)
 
-                If design.Walls(1).S(i).df Then
-                    If Not design.Walls(1).S(i).Clough_Factors Then
+                If design.Walls(1).Stages(i).df Then
+                    If Not design.Walls(1).Stages(i).Clough_Factors Then
                         currPot = DPVH3
                         k = 321
                         standardWarnings(k).AddFromStandardWarning(warnings, standardWarnings(k), warningCount, 1, i, i, Serv12, currPot, Serv37)
@@ -103,7 +103,7 @@ Partial Module WarningChecks
                     If Hs > 0.1 Then
                         y = 1.5 * Hs / 20
                         For mn = 1 To 26
-                            currSoil = UnitConversions.SoilAt_XYZ(i, design.Walls(1).MyWall.X, H_min - y * i, design.Walls(1).S(i), boring, design.Walls(1).MyWall, project.Sleeves, codeSet, True, design, design.UseCustomLineMode, True, True, project.Slabs, project, 0.1)
+                            currSoil = UnitConversions.SoilAt_XYZ(i, design.Walls(1).MyWall.X, H_min - y * i, design.Walls(1).Stages(i), boring, design.Walls(1).MyWall, project.Sleeves, codeSet, True, design, design.UseCustomLineMode, True, True, project.Slabs, project, 0.1)
                             If currSoil.SoilType <> 0 Then
                                 Exit For
                             End If
@@ -118,17 +118,17 @@ Partial Module WarningChecks
                 End If
                 'Wall No 2
                 If design.UseRightWall Then
-                    H_max = Math.Max(design.Walls(0).S(i).LeftSurface(k_2).Y, design.Walls(0).S(i).RightSurface(1).Y)
+                    H_max = Math.Max(design.Walls(0).Stages(i).LeftSurface(k_2).Y, design.Walls(0).Stages(i).RightSurface(1).Y)
                     H_max = Math.Max(H_max, design.Walls(0).MyWall.Top)
 
-                    H_min = Math.Min(design.Walls(0).S(i).LeftSurface(k_2).Y, design.Walls(0).S(i).RightSurface(1).Y)
+                    H_min = Math.Min(design.Walls(0).Stages(i).LeftSurface(k_2).Y, design.Walls(0).Stages(i).RightSurface(1).Y)
                     H_min = Math.Min(H_min, design.Walls(0).MyWall.Top)
 
                     Hs = H_max - H_min
                     Hs = Math.Max(Hs, 0.1)
 
-                    If design.Walls(0).S(i).df Then
-                        If Not design.Walls(0).S(i).Clough_Factors Then
+                    If design.Walls(0).Stages(i).df Then
+                        If Not design.Walls(0).Stages(i).Clough_Factors Then
                             currPot = DPVH3
                             k = 321
                             standardWarnings(k).AddFromStandardWarning(warnings, standardWarnings(k), warningCount, 1, i, i, Tmax_1, currPot, Tmax_1)
@@ -136,7 +136,7 @@ Partial Module WarningChecks
                         If Hs > 0.1 Then
                             y = 1.5 * Hs / 20
                             For mn = 1 To 26
-                                currSoil = UnitConversions.SoilAt_XYZ(i, design.Walls(0).MyWall.X, H_min - y * i, design.Walls(0).S(i), boring, design.Walls(0).MyWall, project.Sleeves, codeSet, True, design, design.UseCustomLineMode, True, True, project.Slabs, project, 0.1)
+                                currSoil = UnitConversions.SoilAt_XYZ(i, design.Walls(0).MyWall.X, H_min - y * i, design.Walls(0).Stages(i), boring, design.Walls(0).MyWall, project.Sleeves, codeSet, True, design, design.UseCustomLineMode, True, True, project.Slabs, project, 0.1)
                                 If currSoil.SoilType <> 0 Then
                                     Exit For
                                 End If
@@ -165,7 +165,7 @@ Partial Module WarningChecks
         Try
 
             For i = 1 To design.GetNumberOfStages
-                If design.Walls(1).S(i).SoilCode_Use Or design.Walls(1).S(i).UseMultipleCodes Then
+                If design.Walls(1).Stages(i).SoilCode_Use Or design.Walls(1).Stages(i).UseMultipleCodes Then
                     Incl_CriticalSoil_Layer = True
                     Exit For
                 End If

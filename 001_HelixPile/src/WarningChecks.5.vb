@@ -292,7 +292,7 @@ Partial Module WarningChecks
 
 
             Dim Cumul = BasicData.RES.Top - BasicData.RES.Left 'excav
-            For j = 0 To BasicData.RES.M.GetUpperBound(1)
+            For j = 0 To BasicData.RES.Moment.GetUpperBound(1)
 
                 AllowMc = 0.0000000001
                 AllowVf_Res = 0.0000000001
@@ -303,32 +303,32 @@ Partial Module WarningChecks
 
                 If Stage(j).StageActive = True Then
 
-                    For i = 0 To BasicData.RES.M.GetUpperBound(0)
+                    For i = 0 To BasicData.RES.Moment.GetUpperBound(0)
                         Res1 = 0.0000000001
-                        If (BasicData.RES.Elevations(j) > BasicData.RES.Top OrElse Cumul > BasicData.RES.Elevations(j)) = False Then
+                        If (BasicData.RES.EL(j) > BasicData.RES.Top OrElse Cumul > BasicData.RES.EL(j)) = False Then
 
 
                             Try
-                                If BasicData.RES.M(i, j) < 0.0000000001 Then
+                                If BasicData.RES.Moment(i, j) < 0.0000000001 Then
 
                                     If BasicData.RES.AxialGrid(i, j) > 0.0000000001 Then
-                                        Res1 = Math.Abs(BasicData.RES.M(i, j) / BasicData.RES.AxialGrid(i, j))
+                                        Res1 = Math.Abs(BasicData.RES.Moment(i, j) / BasicData.RES.AxialGrid(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
                                     End If
                                     If AllowTc_Res < Res1 Then
                                         AllowTc_Res = Math.Max(AllowTc_Res, Res1)
-                                        AllowTc = Math.Abs(BasicData.RES.M(i, j))
+                                        AllowTc = Math.Abs(BasicData.RES.Moment(i, j))
                                     End If
-                                ElseIf BasicData.RES.M(i, j) > 0.0000000001 Then
+                                ElseIf BasicData.RES.Moment(i, j) > 0.0000000001 Then
                                     If BasicData.RES.Compliance(i, j) > 0.0000000001 Then
-                                        Res1 = Math.Abs(BasicData.RES.M(i, j) / BasicData.RES.Compliance(i, j))
+                                        Res1 = Math.Abs(BasicData.RES.Moment(i, j) / BasicData.RES.Compliance(i, j))
                                     Else
                                         Res1 = Double.PositiveInfinity
                                     End If
                                     If AllowMc_Res < Res1 Then
                                         AllowMc_Res = Math.Max(AllowMc_Res, Res1)
-                                        AllowMc = Math.Abs(BasicData.RES.M(i, j))
+                                        AllowMc = Math.Abs(BasicData.RES.Moment(i, j))
                                     End If
                                 End If
                             Catch ex As Exception

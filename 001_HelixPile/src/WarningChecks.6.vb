@@ -186,12 +186,12 @@ Partial Module WarningChecks
 
             For i = 0 To iStage
                 Dim FSmin As Double = GlobalParameters.FS_GW_max_Rec
-                If Supports.Walls(0).S(i).c.Mode = SeismicModes.PseudoStaticNonPermanentPWPEqDistr Then
+                If Supports.Walls(0).Stages(i).c.Mode = SeismicModes.PseudoStaticNonPermanentPWPEqDistr Then
                     Try
-                        For j = 0 To Supports.Walls(0).S(i).cj.GetUpperBound(0)
-                            For v = 0 To Supports.Walls(0).S(i).cj.GetUpperBound(1)
-                                If Supports.Walls(0).S(i).cj(j, v).IsActive = True And Supports.Walls(0).S(i).cj(j, v).FS > GlobalParameters.eps Then
-                                    FSmin = Math.Min(Supports.Walls(0).S(i).cj(j, v).FS, FSmin)
+                        For j = 0 To Supports.Walls(0).Stages(i).cj.GetUpperBound(0)
+                            For v = 0 To Supports.Walls(0).Stages(i).cj.GetUpperBound(1)
+                                If Supports.Walls(0).Stages(i).cj(j, v).IsActive = True And Supports.Walls(0).Stages(i).cj(j, v).FS > GlobalParameters.eps Then
+                                    FSmin = Math.Min(Supports.Walls(0).Stages(i).cj(j, v).FS, FSmin)
                                 End If
                             Next
                         Next j

@@ -351,82 +351,82 @@ Partial Module WarningChecks
                     ap.IsResolved = True
                 Case 53
                     '**Apply Ka Multiplier to all postions all stages for a wall
-                    DS(ap.DSindex).Walls(IsMainWall).S(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
+                    DS(ap.DSindex).Walls(IsMainWall).Stages(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
                     If IsRightWall < 1 Then
                         For i = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(i).S(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
+                            DS(ap.DSindex).Walls(i).Stages(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
                         Next
                     End If
                     ap.IsResolved = True
                 Case 54
-                    DS(ap.DSindex).Walls(IsMainWall).S(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
+                    DS(ap.DSindex).Walls(IsMainWall).Stages(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
                     If IsRightWall < 1 Then
                         For i = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(i).S(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
+                            DS(ap.DSindex).Walls(i).Stages(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
                         Next
                     End If
                     ap.IsResolved = True
                 Case 55
-                    DS(ap.DSindex).Walls(IsMainWall).S(ap.StageNo).Drive_Ka_Htri = CDbl(ap.ValueRec)
+                    DS(ap.DSindex).Walls(IsMainWall).Stages(ap.StageNo).Drive_Ka_Htri = CDbl(ap.ValueRec)
                     If IsRightWall < 1 Then
                         For i = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(i).S(ap.StageNo).Drive_Ka_Htri = CDbl(ap.ValueRec)
+                            DS(ap.DSindex).Walls(i).Stages(ap.StageNo).Drive_Ka_Htri = CDbl(ap.ValueRec)
                         Next
                     End If
                     ap.IsResolved = True
                 Case 56
-                    DS(ap.DSindex).Walls(IsMainWall).S(ap.StageNo).Drive_Ka_HtriBot = CDbl(ap.ValueRec)
+                    DS(ap.DSindex).Walls(IsMainWall).Stages(ap.StageNo).Drive_Ka_HtriBot = CDbl(ap.ValueRec)
                     If IsRightWall < 1 Then
                         For i = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(i).S(ap.StageNo).Drive_Ka_HtriBot = CDbl(ap.ValueRec)
+                            DS(ap.DSindex).Walls(i).Stages(ap.StageNo).Drive_Ka_HtriBot = CDbl(ap.ValueRec)
                         Next
                     End If
                     ap.IsResolved = True
                 Case 57
-                    DS(ap.DSindex).Walls(IsMainWall).S(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
+                    DS(ap.DSindex).Walls(IsMainWall).Stages(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
                     If IsRightWall < 1 Then
                         For i = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(i).S(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
+                            DS(ap.DSindex).Walls(i).Stages(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
                         Next
                     End If
                     ap.IsResolved = True
                 Case 58
-                    DS(ap.DSindex).Walls(IsMainWall).S(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
+                    DS(ap.DSindex).Walls(IsMainWall).Stages(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
                     If IsRightWall < 1 Then
                         For i = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(i).S(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
+                            DS(ap.DSindex).Walls(i).Stages(ap.StageNo).Drive_Ka_Mult = CDbl(ap.ValueRec)
                         Next
                     End If
                     ap.IsResolved = True
                 Case 60
-                    DS(ap.DSindex).Walls(IsMainWall).S(ap.StageNo).h = 2
+                    DS(ap.DSindex).Walls(IsMainWall).Stages(ap.StageNo).h = 2
                     If IsRightWall < 1 Then
                         For i = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(i).S(ap.StageNo).h = 2
+                            DS(ap.DSindex).Walls(i).Stages(ap.StageNo).h = 2
                         Next
                     End If
                     ap.IsResolved = True
                 Case 62
-                    DS(ap.DSindex).Walls(IsMainWall).S(ap.StageNo).l = 1
+                    DS(ap.DSindex).Walls(IsMainWall).Stages(ap.StageNo).l = 1
                     If IsRightWall < 1 Then
                         For i = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(i).S(ap.StageNo).l = 1
+                            DS(ap.DSindex).Walls(i).Stages(ap.StageNo).l = 1
                         Next
                     End If
                     ap.IsResolved = True
                 Case 63
-                    DS(ap.DSindex).Walls(IsMainWall).S(ap.StageNo).Resist_Ko_M = CDbl(ap.ValueRec)
+                    DS(ap.DSindex).Walls(IsMainWall).Stages(ap.StageNo).Resist_Ko_M = CDbl(ap.ValueRec)
                     If IsRightWall < 1 Then
                         For i = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(i).S(ap.StageNo).Resist_Ko_M = CDbl(ap.ValueRec)
+                            DS(ap.DSindex).Walls(i).Stages(ap.StageNo).Resist_Ko_M = CDbl(ap.ValueRec)
                         Next
                     End If
                     ap.IsResolved = True
                 Case 64
-                    DS(ap.DSindex).Walls(IsMainWall).S(ap.StageNo).Resist_KpDIV = CDbl(ap.ValueRec)
+                    DS(ap.DSindex).Walls(IsMainWall).Stages(ap.StageNo).Resist_KpDIV = CDbl(ap.ValueRec)
                     If IsRightWall < 1 Then
                         For i = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(i).S(ap.StageNo).Resist_KpDIV = CDbl(ap.ValueRec)
+                            DS(ap.DSindex).Walls(i).Stages(ap.StageNo).Resist_KpDIV = CDbl(ap.ValueRec)
                         Next
                     End If
                     ap.IsResolved = True
@@ -439,10 +439,10 @@ Partial Module WarningChecks
                     End If
                     ap.IsResolved = True
                 Case 66
-                    DS(ap.DSindex).Walls(IsMainWall).S(ap.StageNo).Clough_Factors = True
+                    DS(ap.DSindex).Walls(IsMainWall).Stages(ap.StageNo).Clough_Factors = True
                     If IsRightWall < 1 Then
                         For i = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(i).S(ap.StageNo).Clough_Factors = True
+                            DS(ap.DSindex).Walls(i).Stages(ap.StageNo).Clough_Factors = True
                         Next
                     End If
                     ap.IsResolved = True
@@ -574,15 +574,15 @@ Partial Module WarningChecks
                 Case 98
                     For i = 1 To DS(ap.DSindex).GetNumberOfStages
                         For ii = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(ii).S(i).UseWallAxial = True
+                            DS(ap.DSindex).Walls(ii).Stages(i).UseWallAxial = True
                         Next
                     Next
 
                 Case 99
                     For i = 1 To DS(ap.DSindex).GetNumberOfStages
                         For ii = 1 To DS(ap.DSindex).GetNumberOfWalls
-                            DS(ap.DSindex).Walls(ii).S(i).fp = 2
-                            DS(ap.DSindex).Walls(ii).S(i).fq = 97
+                            DS(ap.DSindex).Walls(ii).Stages(i).fp = 2
+                            DS(ap.DSindex).Walls(ii).Stages(i).fq = 97
                         Next
                     Next
 

@@ -48,13 +48,13 @@ Partial Module WarningChecks
         For wallIndex As Integer = BinaryResources.GetInt(1) To section.GetNumberOfWalls() Step BinaryResources.GetInt(0)
             For stageIndex As Integer = BinaryResources.GetInt(1) To section.GetNumberOfStages() Step BinaryResources.GetInt(0)
                 Try
-                    Warnings_WaterChecks(stageIndex, section.Walls(wallIndex).S, section.ExtraLayers, warnings, unitSystem, wallIndex)
+                    Warnings_WaterChecks(stageIndex, section.Walls(wallIndex).Stages, section.ExtraLayers, warnings, unitSystem, wallIndex)
                 Catch ex As Exception
                 End Try
 
                 Try
                     If section.UseConventional = True Then
-                        Warnings_ClassicalAssumptions(stageIndex, section.Walls(wallIndex).S(stageIndex), section.ExtraLayers, warnings, unitSystem, wallIndex, section)
+                        Warnings_ClassicalAssumptions(stageIndex, section.Walls(wallIndex).Stages(stageIndex), section.ExtraLayers, warnings, unitSystem, wallIndex, section)
                     End If
                 Catch ex As Exception
                 End Try

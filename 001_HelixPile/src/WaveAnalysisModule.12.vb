@@ -19,7 +19,7 @@ Partial Module WaveAnalysisModule
             Dim Temp As Double
             Dim LW_HW As Double
             rpt.Add_SimpleText(TextDecoder.Decode("", 59312))
-            Dim wss_N_1 = Slice.Walls(SliceIndex).S(sakht)
+            Dim wss_N_1 = Slice.Walls(SliceIndex).Stages(sakht)
             hs = wss_N_1.WallBottomActive
             If Slice.Walls(SliceIndex).MyWall.UseRT_Wall = False Then
                 hs = WL_Overtooping_Point

@@ -9,7 +9,7 @@ Partial Friend Module WaveAnalysisModule
             End If
 
             Dim BrW As StageListHelpers.StageSettings
-            BrW = BW.Walls(X).S(SectionIndex)
+            BrW = BW.Walls(X).Stages(SectionIndex)
 
             hb = BrW.WallBottomActive
 

@@ -7,7 +7,7 @@ Partial Module WaveAnalysisModule
 
 		Public Sub CalculateWavePressures(ByRef stageIndex As Integer, ByRef setWaveProcess As SummaryTableBuilder.DesignSection, ByRef wallIndex As Integer, ByRef word As FormulaFormatting.FractionBuilder, ByRef PrimaryWaveOutput As WallAnalysis.WallSolver, ByRef Environment As CountryLookup.ProjectModel, ByVal WallDomainAvailable As Boolean, ByRef doc As SoilCodeDefaults.SoilCodeSet, ByVal ReductionFactorAvailable As Boolean, ByVal eRF As Double)
 			If Not DefaultFlag Then Exit Sub
-			Dim stage As StageListHelpers.StageSettings = setWaveProcess.Walls(wallIndex).S(stageIndex)
+			Dim stage As StageListHelpers.StageSettings = setWaveProcess.Walls(wallIndex).Stages(stageIndex)
 			With stage
 				Dim ElevLeft As Double = .GetSurfaceELleft()
 				Dim ElevRight As Double = .GetSurfaceELright()

@@ -3,7 +3,7 @@ Partial Module WaveAnalysisModule
 
         Public Function PROVERBS_METHOD(ByRef ArrayIndex As Integer, ByRef SoildID As SummaryTableBuilder.DesignSection, ByRef MyWall_Index As Integer, ByRef Y_MudLine As Double, ByRef FLEX As Double, ByRef MyReport As FormulaFormatting.FractionBuilder, ByRef ProvMaxAmplitude_Bottom As Integer, ByRef R As CountryLookup.ProjectModel) As Integer
 
-            Dim Stage As StageListHelpers.StageSettings = SoildID.Walls(MyWall_Index).S(ArrayIndex)
+            Dim Stage As StageListHelpers.StageSettings = SoildID.Walls(MyWall_Index).Stages(ArrayIndex)
             Dim WallBottom_SoilTypeLayerIndex As Double = Stage.WallBottomActive
 
 
