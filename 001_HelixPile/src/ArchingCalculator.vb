@@ -307,7 +307,7 @@ Partial Module ArchingCalculator
                 ReducedArch = ReduceArchFactorClay(ValueUpper, ValueLower, ValueY, KfactorReduce * yMaxValue * MaxArchFactorUpper)
             Else
                 Dim pa As Double = BinaryResources.GetDouble(19)
-                If ProjInfo.UnitSystem > 1 Then pa = BinaryResources.GetDouble(20) * UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(ProjInfo.UnitSystem - 1).S
+                If ProjInfo.UnitSystem > 1 Then pa = BinaryResources.GetDouble(20) * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(ProjInfo.UnitSystem - 1).SectionModulus
                 ReducedArch = ReduceArchFactorClay(ValueUpper, ValueLower, ValueY, BinaryResources.GetDouble(21) * Cu / pa)
             End If
             Return ((MaxArchFactorUpper + ReducedArch) * Cu)

@@ -56,8 +56,8 @@ Partial Module BuildingModel
                     InteriorWall.DENS = 434
                     ExteriorWall.DENS = 286
                 Case Is >= 2
-                    densityFactor = UnitConversions.MaterialTable(1).g / UnitConversions.MaterialTable(projectInfo.UnitSystem - 1).g
-                    loadFactor = UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(projectInfo.UnitSystem - 1).S
+                    densityFactor = UnitConversions.MaterialTable(1).Gravity / UnitConversions.MaterialTable(projectInfo.UnitSystem - 1).Gravity
+                    loadFactor = UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(projectInfo.UnitSystem - 1).SectionModulus
                     Xwidth = 85
                     Ywidth = 96
                     nFloors = 2

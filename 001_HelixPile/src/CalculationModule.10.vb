@@ -298,7 +298,7 @@ Partial Module CalculationModule
                 Dim EltopBelow As Double
                 If i < NL Then : EltopBelow = BL_new.Layers(i + 1).EL : Else : EltopBelow = Botom : End If
 
-                BoreLogs_Original_OldProFile(BL_new.Layers(i).a) = Z.EstimateSoilLayerFromSPT(BoreLogs_Original_OldProFile(BL_new.Layers(i).a), EltopLayer, EltopBelow, SSPT, DS, BL, BoreLogs_Original_OldProFile(BL_new.Layers(i).a).SoilType, DS.Options, NEW_SoilProFile, NewSoilProFile, BoreLogs_Original)
+                BoreLogs_Original_OldProFile(BL_new.Layers(i).SoilTypeIndex) = Z.EstimateSoilLayerFromSPT(BoreLogs_Original_OldProFile(BL_new.Layers(i).SoilTypeIndex), EltopLayer, EltopBelow, SSPT, DS, BL, BoreLogs_Original_OldProFile(BL_new.Layers(i).SoilTypeIndex).SoilType, DS.Options, NEW_SoilProFile, NewSoilProFile, BoreLogs_Original)
             Next
 
         End Sub
@@ -315,7 +315,7 @@ Partial Module CalculationModule
             For K = 0 To List_of_Soil_Type_in_each_layer.Count - 1 ' each soil type in layer -> create a single soil
                 Dim SoilList_ofType As New List(Of EarthPressure.SoilLayer2)
                 For i = 1 To BoreLogs.Nlayers ' go over each bore log layer
-                    If BoreLogs.Layers(i).a = List_of_Soil_Type_in_each_layer(K) Then ' if found soil type of interest
+                    If BoreLogs.Layers(i).SoilTypeIndex = List_of_Soil_Type_in_each_layer(K) Then ' if found soil type of interest
                         Call AddSPTsoilsToList(SoilList_ofType, BoreLogs, DS, Sowat_Gwt, i, NEW_SoilProFile, List_of_Soil_Type_in_each_layer(K), Excel_Data_Variabless, Botom, SSPT, NewSoilProFile, BoreLogs_Original)
                     End If
                 Next i
@@ -379,7 +379,7 @@ Partial Module CalculationModule
                         Dim Botom As Double = FDS(DSF).ProjectInfo.Bottom
 
                         For L_index = 1 To BoreLogs(BL_num).Nlayers ' go over each bore log layer
-                            If BoreLogs(BL_num).Layers(L_index).a = List_of_Soil_Type_in_each_layer(K) Then ' if found soil type of interest
+                            If BoreLogs(BL_num).Layers(L_index).SoilTypeIndex = List_of_Soil_Type_in_each_layer(K) Then ' if found soil type of interest
                                 Call AddSPTsoilsToList(SoilList_ofType, BoreLogs(BL_num), FDS(DSF), Sowat_Gwt, L_index, NEW_SoilProFile, List_of_Soil_Type_in_each_layer(K), Excel_Data_Variabless, Botom, SSPT(SPTc_i), BoreLogs_Original.Slabs, BoreLogs_Original)
                             End If
                         Next L_index

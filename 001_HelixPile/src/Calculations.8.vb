@@ -254,7 +254,7 @@ Partial Friend Module Calculations
                             reference = BinaryResources.GetDouble(2733)
                         End If
                         If CountryLookup.GeneralInfo().UnitSystem > BinaryResources.GetInt(3) Then
-                            reference = BinaryResources.GetDouble(2733) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - BinaryResources.GetInt(0)).S
+                            reference = BinaryResources.GetDouble(2733) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - BinaryResources.GetInt(0)).SectionModulus
                         End If
                         Adh = reference / cohesion
                         Adh = Min(Adh, BinaryResources.GetDouble(43))

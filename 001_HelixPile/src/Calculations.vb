@@ -181,7 +181,7 @@ Partial Friend Module Calculations
                     If Domained > BinaryResources.GetDouble(8) Then
                         Q = BinaryResources.GetDouble(974)
                         If CountryLookup.GeneralInfo.UnitSystem = BinaryResources.GetInt(3) Then Q = BinaryResources.GetDouble(2733)
-                        If CountryLookup.GeneralInfo.UnitSystem > BinaryResources.GetInt(3) Then Q = BinaryResources.GetDouble(2733) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - BinaryResources.GetInt(0)).S
+                        If CountryLookup.GeneralInfo.UnitSystem > BinaryResources.GetInt(3) Then Q = BinaryResources.GetDouble(2733) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
                         bk_adhesion = Q / Domained
                         bk_adhesion = Math.Min(bk_adhesion, BinaryResources.GetDouble(43))
                         bk_adhesion = Math.Max(bk_adhesion, BinaryResources.GetDouble(1))
@@ -225,8 +225,8 @@ Partial Friend Module Calculations
                     Dim Pa_Kpa1 As Double = BinaryResources.GetDouble(373)
                     Dim Pa_Kpa2 As Double = BinaryResources.GetDouble(3132)
                     If CountryLookup.GeneralInfo.UnitSystem <> BinaryResources.GetInt(3) Then
-                        Pa_Kpa1 *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - BinaryResources.GetInt(0)).S
-                        Pa_Kpa2 *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - BinaryResources.GetInt(0)).S
+                        Pa_Kpa1 *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
+                        Pa_Kpa2 *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
                     End If
                     If Domained < Pa_Kpa1 Then
                         Return BinaryResources.GetDouble(102) - BinaryResources.GetDouble(5) * (Domained / Pa_Kpa1)
@@ -250,7 +250,7 @@ Partial Friend Module Calculations
                     If N > BinaryResources.GetDouble(8) Then Return factor * (Domained / N) ^ BinaryResources.GetDouble(4222) Else Return BinaryResources.GetDouble(17)
                 Case Tieback.Code10
                     Dim Pr As Double = BinaryResources.GetDouble(88)
-                    If CountryLookup.GeneralInfo.UnitSystem <> BinaryResources.GetInt(0) Then Pr *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - BinaryResources.GetInt(0)).S
+                    If CountryLookup.GeneralInfo.UnitSystem <> BinaryResources.GetInt(0) Then Pr *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
                     Dim pl = Domained / Pr
                     If pl <= BinaryResources.GetDouble(83) Then
                         Return BinaryResources.GetDouble(177)
@@ -263,8 +263,8 @@ Partial Friend Module Calculations
                     Dim tmp2 = BinaryResources.GetDouble(17)
                     Dim tmp1 = BinaryResources.GetDouble(83)
                     If CountryLookup.GeneralInfo.UnitSystem <> BinaryResources.GetInt(0) Then
-                        tmp2 *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - BinaryResources.GetInt(0)).S
-                        tmp1 *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - BinaryResources.GetInt(0)).S
+                        tmp2 *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
+                        tmp1 *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
                     End If
                     Dim sab = BinaryResources.GetDouble(9) - BinaryResources.GetDouble(17) * (Domained - tmp2) / (tmp1 - tmp2)
                     Return Math.Min(Math.Max(sab, BinaryResources.GetDouble(17)), BinaryResources.GetDouble(9))

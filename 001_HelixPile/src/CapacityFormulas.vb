@@ -62,8 +62,8 @@ Module CapacityFormulas
             Dim _SoilTypesult As Double = SoilType
             Dim _sigmaVolWeight As Double = VolWeight
             If unitGr.UnitSystem <> BinaryResources.GetInt(3) Then
-                _SoilTypesult *= UnitConversions.MaterialTable(unitGr.UnitSystem - BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S
-                _sigmaVolWeight *= BinaryResources.GetDouble(240) * UnitConversions.MaterialTable(unitGr.UnitSystem - BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S
+                _SoilTypesult *= UnitConversions.MaterialTable(unitGr.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus
+                _sigmaVolWeight *= BinaryResources.GetDouble(240) * UnitConversions.MaterialTable(unitGr.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus
             Else
                 _sigmaVolWeight *= BinaryResources.GetDouble(240)
             End If

@@ -483,7 +483,7 @@ Partial Module CostReports
 
             i = 1
 
-            If Current_StudyCase.Sleeves(SectDef.Layers(i).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
+            If Current_StudyCase.Sleeves(SectDef.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
 
                 EL2 = SectDef.Layers(i).EL
                 EL3 = ProjectSpecs.Bottom
@@ -497,7 +497,7 @@ Partial Module CostReports
         If N > 1 Then
             For i = 1 To N - 1
 
-                If Current_StudyCase.Sleeves(SectDef.Layers(i).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
+                If Current_StudyCase.Sleeves(SectDef.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
 
 
                     EL2 = SectDef.Layers(i).EL
@@ -511,7 +511,7 @@ Partial Module CostReports
             Next i
 
             i = N
-            If Current_StudyCase.Sleeves(SectDef.Layers(i).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
+            If Current_StudyCase.Sleeves(SectDef.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
 
                 EL2 = SectDef.Layers(i).EL
                 EL3 = ProjectSpecs.Bottom
@@ -542,7 +542,7 @@ Partial Module CostReports
 
             i = 1
 
-            If Current_StudyCase.Sleeves(SectDef.Layers(i).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
+            If Current_StudyCase.Sleeves(SectDef.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
 
                 EL2 = SectDef.Layers(i).EL
                 EL3 = ProjectSpecs.Bottom
@@ -556,7 +556,7 @@ Partial Module CostReports
         If N > 1 Then
             For i = 1 To N - 1
 
-                If Current_StudyCase.Sleeves(SectDef.Layers(i).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
+                If Current_StudyCase.Sleeves(SectDef.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
 
                     EL2 = SectDef.Layers(i).EL
                     EL3 = SectDef.Layers(i + 1).EL
@@ -569,7 +569,7 @@ Partial Module CostReports
             Next i
 
             i = N
-            If Current_StudyCase.Sleeves(SectDef.Layers(i).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
+            If Current_StudyCase.Sleeves(SectDef.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
 
                 EL2 = SectDef.Layers(i).EL
                 EL3 = ProjectSpecs.Bottom

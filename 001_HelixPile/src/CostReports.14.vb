@@ -565,7 +565,7 @@ Partial Module CostReports
             Dim EL1, EL2 As Double
             If NUM_LAYER = 0 Then
                 L2 = 0
-                If Project.Sleeves(ac.Layers(L2).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
+                If Project.Sleeves(ac.Layers(L2).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
                     EL1 = ac.Layers(L2).EL
                     EL2 = units.Bottom
                     If EL1 >= L6 And EL2 < L6 Then
@@ -582,7 +582,7 @@ Partial Module CostReports
                 ' NUM_LAYER + 1 entries. The last one runs down to units.Bottom and is handled
                 ' after the loop.
                 For L2 = 0 To Num
-                    If Project.Sleeves(ac.Layers(L2).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
+                    If Project.Sleeves(ac.Layers(L2).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
                         EL1 = ac.Layers(L2).EL
                         EL2 = ac.Layers(L2 + 1).EL
                         ' This case is the rock layer containing the upper end. The next case is a
@@ -598,7 +598,7 @@ Partial Module CostReports
                 Next
                 'Does the Last Layer
                 L2 = NUM_LAYER
-                If Project.Sleeves(ac.Layers(L2).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
+                If Project.Sleeves(ac.Layers(L2).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
                     EL1 = ac.Layers(L2).EL
                     EL2 = units.Bottom
                     If EL1 >= L6 And EL2 < L6 Then
@@ -619,7 +619,7 @@ Partial Module CostReports
                 If NUM_LAYER = 0 Then
                     EL1 = ac.Layers(0).EL
                     EL2 = units.Bottom
-                    If L6 <= EL1 And Project.Sleeves(ac.Layers(0).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
+                    If L6 <= EL1 And Project.Sleeves(ac.Layers(0).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
                         totLengthInRock = l_free + l_fix
                     Else
                         totLengthInRock = 0.0
@@ -629,14 +629,14 @@ Partial Module CostReports
                     For L2 = 0 To Num
                         EL1 = ac.Layers(L2).EL
                         EL2 = ac.Layers(L2 + 1).EL
-                        If L6 <= EL1 And L6 > EL2 And Project.Sleeves(ac.Layers(L2).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
+                        If L6 <= EL1 And L6 > EL2 And Project.Sleeves(ac.Layers(L2).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
                             totLengthInRock = l_free + l_fix
                             Return totLengthInRock
                         End If
                     Next
                     L2 = NUM_LAYER
                     EL1 = ac.Layers(L2).EL
-                    If L6 <= EL1 And Project.Sleeves(ac.Layers(L2).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
+                    If L6 <= EL1 And Project.Sleeves(ac.Layers(L2).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
                         totLengthInRock = l_free + l_fix
                     End If
                 End If

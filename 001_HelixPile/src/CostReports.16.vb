@@ -236,7 +236,7 @@ DeleteDoubles:
         ' Layers run from index 1 to N_Layers. A rock band spans from the layer's EL down to the
         ' next layer's EL.
         For i = 1 To N_Layers
-            If GI.Sleeves(Soil.Layers(i).a).SoilType = BinaryResources.GetInt(16) Then
+            If GI.Sleeves(Soil.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
                 N_Rock = N_Rock + 1
                 ReDim Preserve El_Top(N_Rock)
                 ReDim Preserve El_Bot(N_Rock)

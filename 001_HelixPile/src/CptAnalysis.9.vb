@@ -23,7 +23,7 @@ Partial Module CptAnalysis
                 If ai.SoilBehaviorIndex < BinaryResources.GetDouble(9) Then i = i
                 Me.MeanIc = ai.SoilBehaviorIndex
                 Dim AtmP As Double = BinaryResources.GetDouble(861)
-                If uc.UnitSystem <> BinaryResources.GetInt(3) Then AtmP *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(uc.UnitSystem - 1).S
+                If uc.UnitSystem <> BinaryResources.GetInt(3) Then AtmP *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(uc.UnitSystem - 1).SectionModulus
                 Me.SBTn = Me.returnCPTsoilType(ai.SoilBehaviorIndex, ai.NormalizedQt, ai.FrictionRatioPercent)
                 Me.SBTnDescription = Me.ReturnCPTsoilDescriptions(Me.SBTn)
                 If Me.SBTn < 0 Then i = i
@@ -241,7 +241,7 @@ Partial Module CptAnalysis
         End Function
         Function N60_SPT(ByRef qT_MPa As Double, ByRef SBTnIC As Double, ByRef uc As ProjectInfoHelper.ProjectInfo2)
             Dim AtmPressure As Double = BinaryResources.GetDouble(861)
-            If uc.UnitSystem <> BinaryResources.GetInt(3) Then AtmPressure *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(uc.UnitSystem - 1).S
+            If uc.UnitSystem <> BinaryResources.GetInt(3) Then AtmPressure *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(uc.UnitSystem - 1).SectionModulus
             Return Math.Min(qT_MPa / AtmPressure / (BinaryResources.GetDouble(864) * (BinaryResources.GetDouble(9) - Math.Min(SBTnIC / BinaryResources.GetDouble(1005), BinaryResources.GetDouble(478)))), BinaryResources.GetDouble(619))
         End Function
         Function ReturnCPTsoilDescriptions(ByVal sbtn As Integer) As String

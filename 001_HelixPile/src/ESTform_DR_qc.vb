@@ -24,7 +24,7 @@ Public Class ESTform_DR_qC
             Dim X As Double = 85
             Dim IMAX As Integer = 40
             If (A > 3) Then
-                X = X * (UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(A - 1).S) 'from Kpa to tsf
+                X = X * (UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(A - 1).SectionModulus) 'from Kpa to tsf
                 IMAX = 40
             End If
             If A = 1 Then
@@ -201,7 +201,7 @@ Public Class ESTform_DR_qC
         'Update SVE
         Dim c As Double = 18 'Ton/m3 o kN/m3 o kN/m3 o lb/ft3
         If CountryLookup.Project3D.GeneralInfo.UnitSystem <> 3 Then 'Not metric
-            c = c * (UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(CountryLookup.Project3D.GeneralInfo.UnitSystem - 1).S)
+            c = c * (UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(CountryLookup.Project3D.GeneralInfo.UnitSystem - 1).SectionModulus)
             c = Math.Round(c, 2)
         End If
         Me.SveInput.Text = MySVE

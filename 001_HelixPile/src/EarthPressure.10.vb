@@ -30,8 +30,8 @@ Partial Module EarthPressure
                     CN1 = BinaryResources.GetDouble(306) : CN2 = BinaryResources.GetDouble(831)
                     DR = Math.Min(DR, BinaryResources.GetDouble(9))
             End Select
-            CN1 *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).g / (UnitConversions.MaterialTable(CInt(depth - BinaryResources.GetDouble(9))).g)
-            CN2 *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).g / (UnitConversions.MaterialTable(CInt(depth - BinaryResources.GetDouble(9))).g)
+            CN1 *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Gravity / (UnitConversions.MaterialTable(CInt(depth - BinaryResources.GetDouble(9))).Gravity)
+            CN2 *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Gravity / (UnitConversions.MaterialTable(CInt(depth - BinaryResources.GetDouble(9))).Gravity)
         End If
 
         If depth = BinaryResources.GetDouble(9) Then
@@ -75,7 +75,7 @@ Partial Module EarthPressure
                                    ByRef D_b_bar As Integer, ByRef D_b_bar_m As Double) As Double
         Dim PA_Bar = BinaryResources.GetDouble(3373)
         Dim D_b_pa As Double = BinaryResources.GetDouble(9)
-        If D_b_bar <> BinaryResources.GetInt(3) Then D_b_pa = UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(D_b_bar - BinaryResources.GetInt(0)).S
+        If D_b_bar <> BinaryResources.GetInt(3) Then D_b_pa = UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(D_b_bar - BinaryResources.GetInt(0)).SectionModulus
         D_b_bar_m = PA_Bar * D_b_pa
         Try
 
@@ -90,7 +90,7 @@ Partial Module EarthPressure
                                    ByRef D_b_bar As Integer, ByRef D_b_bar_m As Double, ByRef ashjb As FormulaFormatting.FractionBuilder) As Double
         Dim PA_Bar = BinaryResources.GetDouble(3373)
         Dim D_b_pa As Double = BinaryResources.GetDouble(9)
-        If D_b_bar <> BinaryResources.GetInt(3) Then D_b_pa = UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(D_b_bar - BinaryResources.GetInt(0)).S
+        If D_b_bar <> BinaryResources.GetInt(3) Then D_b_pa = UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(D_b_bar - BinaryResources.GetInt(0)).SectionModulus
         D_b_bar_m = PA_Bar * D_b_pa
         Try
 
@@ -135,7 +135,7 @@ Partial Module EarthPressure
                                         ByRef D_b_bar As Integer, ByRef D_b_bar_m As Double) As Double
         Dim PA_Bar = BinaryResources.GetDouble(3373)
         Dim D_b_pa As Double = BinaryResources.GetDouble(9)
-        If D_b_bar <> BinaryResources.GetInt(3) Then D_b_pa = UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(D_b_bar - BinaryResources.GetInt(0)).S
+        If D_b_bar <> BinaryResources.GetInt(3) Then D_b_pa = UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(D_b_bar - BinaryResources.GetInt(0)).SectionModulus
         D_b_bar_m = PA_Bar * D_b_pa
         Try
 
@@ -153,12 +153,12 @@ Partial Module EarthPressure
             Qp = BinaryResources.GetDouble(368) * NL * (BinaryResources.GetDouble(92) - NL)
             Qp = Math.Max(Qp, BinaryResources.GetDouble(8))
             If AnchorType > BinaryResources.GetInt(3) Then
-                Qp *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(AnchorType - BinaryResources.GetInt(0)).S
+                Qp *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(AnchorType - BinaryResources.GetInt(0)).SectionModulus
                 If AnchorType = BinaryResources.GetInt(Sixteen) Then
                     Qp *= BinaryResources.GetDouble(426)
                 End If
             ElseIf AnchorType = BinaryResources.GetInt(0) Then
-                Qp *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(AnchorType - BinaryResources.GetInt(0)).S
+                Qp *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(AnchorType - BinaryResources.GetInt(0)).SectionModulus
                 Qp *= BinaryResources.GetDouble(86)
                 Qp *= BinaryResources.GetDouble(892)
             End If
@@ -196,7 +196,7 @@ Partial Module EarthPressure
 
             Qp *= BinaryResources.GetDouble(86)
             If AnchorType > BinaryResources.GetInt(3) Then
-                Qp *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).PR / UnitConversions.MaterialTable(AnchorType - BinaryResources.GetInt(0)).PR
+                Qp *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).PressureRatio / UnitConversions.MaterialTable(AnchorType - BinaryResources.GetInt(0)).PressureRatio
             ElseIf AnchorType = BinaryResources.GetInt(0) Then
                 Qp *= BinaryResources.GetDouble(240)
                 Qp *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(AnchorType - BinaryResources.GetInt(0)).d * BinaryResources.GetDouble(86)
@@ -230,7 +230,7 @@ Partial Module EarthPressure
 
             Qp = v0 * BinaryResources.GetDouble(86)
             If AnchorType > BinaryResources.GetInt(3) Then
-                Qp *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).PR / UnitConversions.MaterialTable(AnchorType - BinaryResources.GetInt(0)).PR
+                Qp *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).PressureRatio / UnitConversions.MaterialTable(AnchorType - BinaryResources.GetInt(0)).PressureRatio
             ElseIf AnchorType = BinaryResources.GetInt(0) Then
                 Qp *= BinaryResources.GetDouble(240)
                 Qp *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(AnchorType - BinaryResources.GetInt(0)).d * BinaryResources.GetDouble(86)
@@ -266,7 +266,7 @@ Partial Module EarthPressure
 
             Qp = v0 * BinaryResources.GetDouble(86)
             If AnchorType > BinaryResources.GetInt(3) Then
-                Qp *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).PR / UnitConversions.MaterialTable(AnchorType - BinaryResources.GetInt(0)).PR
+                Qp *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).PressureRatio / UnitConversions.MaterialTable(AnchorType - BinaryResources.GetInt(0)).PressureRatio
             ElseIf AnchorType = BinaryResources.GetInt(0) Then
                 Qp *= BinaryResources.GetDouble(240)
                 Qp *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(AnchorType - BinaryResources.GetInt(0)).d * BinaryResources.GetDouble(86)

@@ -192,7 +192,7 @@ Partial Module EarthPressure
     Public Function Soil_EST_E_RandolphNSPT(ByRef Nspt As Double, ByRef factor As Double, ByRef unit_system As Integer) As Double
         Dim result As Double = Nspt * (BinaryResources.GetDouble(Eleven) * (BinaryResources.GetDouble(9) + factor)) * BinaryResources.GetDouble(86)
         If unit_system <> BinaryResources.GetInt(3) Then
-            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).S
+            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).SectionModulus
         End If
         Return Math.Round(result, BinaryResources.GetInt(0))
     End Function
@@ -200,7 +200,7 @@ Partial Module EarthPressure
     Public Function Soil_EST_E_DApollonia1970(ByRef Nspt As Double, unit_system As Integer) As Double
         Dim result As Double = (BinaryResources.GetDouble(377) + BinaryResources.GetDouble(234) * Nspt) * BinaryResources.GetDouble(86)
         If unit_system <> BinaryResources.GetInt(3) Then
-            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).S
+            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).SectionModulus
         End If
         Return Math.Round(result, BinaryResources.GetInt(0))
     End Function
@@ -208,7 +208,7 @@ Partial Module EarthPressure
     Public Function Soil_EST_E_BowlesSandGravel1(ByRef Nspt As Double, unit_system As Integer) As Double
         Dim result As Double = BinaryResources.GetDouble(51) * (Nspt + BinaryResources.GetDouble(92)) * BinaryResources.GetDouble(86)
         If unit_system <> BinaryResources.GetInt(3) Then
-            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).S
+            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).SectionModulus
         End If
         Return Math.Round(result, BinaryResources.GetInt(0))
     End Function
@@ -216,7 +216,7 @@ Partial Module EarthPressure
     Public Function Soil_EST_E_Mudstone(ByRef Nspt As Double, unit_system As Integer) As Double
         Dim result As Double = BinaryResources.GetDouble(2117) * Nspt
         If unit_system <> BinaryResources.GetInt(3) Then
-            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).S
+            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).SectionModulus
         End If
         Return Math.Round(result, BinaryResources.GetInt(0))
     End Function
@@ -229,7 +229,7 @@ Partial Module EarthPressure
             result = (BinaryResources.GetDouble(111) * (Nspt + BinaryResources.GetDouble(92)) + BinaryResources.GetDouble(Eleven)) * BinaryResources.GetDouble(86)
         End If
         If unit_system <> BinaryResources.GetInt(3) Then
-            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).S
+            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).SectionModulus
         End If
         Return Math.Round(result, BinaryResources.GetInt(0))
     End Function
@@ -237,7 +237,7 @@ Partial Module EarthPressure
     Public Function Soil_EST_E_BowlesSiltySand(ByRef Nspt As Double, unit_system As Integer) As Double
         Dim result As Double = BinaryResources.GetDouble(5) * (Nspt + BinaryResources.GetDouble(92)) * BinaryResources.GetDouble(86)
         If unit_system <> BinaryResources.GetInt(3) Then
-            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).S
+            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).SectionModulus
         End If
         Return Math.Round(result, BinaryResources.GetInt(0))
     End Function
@@ -245,7 +245,7 @@ Partial Module EarthPressure
     Public Function Soil_EST_E_25NSPT(ByRef Nspt As Double, ByRef unit_system As Integer) As Double
         Dim result As Double = Nspt * BinaryResources.GetDouble(101) * BinaryResources.GetDouble(86)
         If unit_system <> BinaryResources.GetInt(3) Then
-            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).S
+            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).SectionModulus
         End If
         Return Math.Round(result, BinaryResources.GetInt(0))
     End Function
@@ -253,7 +253,7 @@ Partial Module EarthPressure
     Public Function Soil_EST_E_qC(ByRef qc As Double, ByRef sigma_v As Double, ByRef unit_system As Integer) As Double
         Dim result As Double = BinaryResources.GetDouble(1602) * qc * BinaryResources.GetDouble(86)
         If unit_system <> BinaryResources.GetInt(3) Then
-            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).S
+            result *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).SectionModulus
         End If
         Return result
     End Function
@@ -285,7 +285,7 @@ Partial Module EarthPressure
         Dim Dr As Double
         Try
             If unit_system <> BinaryResources.GetInt(3) Then
-                pressure *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).S
+                pressure *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(unit_system - BinaryResources.GetInt(0)).SectionModulus
             End If
             Dr = BinaryResources.GetDouble(3067) * (Math.Log10(qc / Math.Sqrt(pressure * sigma_v)) - BinaryResources.GetDouble(9))
         Catch ex As Exception

@@ -192,7 +192,7 @@ Module EarthPressureMath
         Public Shared Function Passive3D_PartialWedgeTrapezoidal(ByRef lateralCoefficient As Double, ByRef layerIndex As Int32, ByRef soils As List(Of EarthPressure.SoilLayer2), ByRef slopeAngle As Double, ByVal pPA As Double, ByRef spacing As Double, ByRef bottomElevation As Double, ByRef topElevation As Double, ByRef waterElevation As Double, ByRef projectInfo As ProjectInfoHelper.ProjectInfo2, ByRef waterUnitWeight As Double, ByRef wallFrictionPercent As Double, ByRef wedgeHeight As Double, ByRef wedgeBottom As Double) As Double
 
             Dim boring As New BoringHelpers.Boring(BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
-            boring.Layers(BinaryResources.GetInt(0)).EL = topElevation : boring.Layers(BinaryResources.GetInt(0)).SoilIndex = layerIndex
+            boring.Layers(BinaryResources.GetInt(0)).EL = topElevation : boring.Layers(BinaryResources.GetInt(0)).SoilTypeIndex = layerIndex
             boring.Layers(BinaryResources.GetInt(0)).OCR = BinaryResources.GetDouble(9) : boring.Layers(BinaryResources.GetInt(0)).Ko = BinaryResources.GetDouble(9) - Math.Sin(GeometryHelpers.ToRadians(soils(layerIndex).FrictionAngle))
             Dim phi As Double = GeometryHelpers.ToRadians(soils(layerIndex).FrictionAngle) : Dim baseLevel As Double = topElevation - bottomElevation
             Dim failureAngle As Double = (BinaryResources.GetDouble(12) - (BinaryResources.GetDouble(17) * phi))

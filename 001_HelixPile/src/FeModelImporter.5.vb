@@ -341,7 +341,7 @@ Partial Friend Class FeModelImporter
             Else
                 gpVolume = New FEboxvolume3D(XMin, Width, Bore.EL(iv + 1), XMax, YMax, ar)
             End If
-            gpVolume.matid = Bore.Layers(iv).a - 1
+            gpVolume.matid = Bore.Layers(iv).SoilTypeIndex - 1
             gpVolume.EarthPressureCoefficient = Bore.Layers(iv).Ko
             Volumes.Add(gpVolume)
         Next

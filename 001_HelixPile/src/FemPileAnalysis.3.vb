@@ -19,8 +19,8 @@ Partial Module FemPileAnalysis
                 Return BinaryResources.GetDouble(3)
             Else
                 Dim mySoil As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
-                soilin(cp.Layers(il).a).CopyTo(mySoil, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
-                Dim vER As Integer = cp.Layers(il).a
+                soilin(cp.Layers(il).SoilTypeIndex).CopyTo(mySoil, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
+                Dim vER As Integer = cp.Layers(il).SoilTypeIndex
                 If mySoil.SoilType = BinaryResources.GetInt(2) Then Return BinaryResources.GetDouble(8)
                 Dim RP As Double = cp.Layers(BinaryResources.GetInt(0)).EL - X
                 Dim zmax As Double = ReturnRPmaxFactor(mySoil) * RP
@@ -86,7 +86,7 @@ Partial Module FemPileAnalysis
                             'Define soil for sub stress analysis
                             il = cp.LayerIndexAtEL(ZC)
                             Dim adatta As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
-                            soilin(cp.Layers(il).a).CopyTo(adatta, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
+                            soilin(cp.Layers(il).SoilTypeIndex).CopyTo(adatta, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
                             UnitConversions.AdjustSoilForUndrainedState(UndraEx, adatta, adatta)
 
                             'Define VERTICAL PRESSURE for stress analysis
@@ -104,7 +104,7 @@ Partial Module FemPileAnalysis
                             ' that currently governs the minimum.
                             If Pmax2 < PMIN Then
                                 If SoilResults IsNot Nothing Then
-                                    SoilResults.SoilIndex = cp.Layers(il).a
+                                    SoilResults.SoilIndex = cp.Layers(il).SoilTypeIndex
                                     SoilResults.Elevation = zmax
                                     SoilResults.FrictionRatio = adatta.FrictionAngle
                                     SoilResults.Shear = adatta.Cohesion
@@ -127,7 +127,7 @@ Partial Module FemPileAnalysis
                             'Define soil for sub stress analysis
                             il = cp.LayerIndexAtEL(ZC)
                             Dim adatta As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
-                            soilin(cp.Layers(il).a).CopyTo(adatta, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
+                            soilin(cp.Layers(il).SoilTypeIndex).CopyTo(adatta, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
                             UnitConversions.AdjustSoilForUndrainedState(UndraEx, adatta, adatta)
 
                             'Define VERTICAL PRESSURE for stress analysis
@@ -191,8 +191,8 @@ Partial Module FemPileAnalysis
                 Return BinaryResources.GetDouble(3)
             Else
                 Dim mySoil As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
-                Dim vER As Integer = cp.Layers(il).a
-                myClaysin(cp.Layers(il).a).CopyTo(mySoil, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
+                Dim vER As Integer = cp.Layers(il).SoilTypeIndex
+                myClaysin(cp.Layers(il).SoilTypeIndex).CopyTo(mySoil, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
                 If mySoil.SoilType = BinaryResources.GetInt(2) Then Return BinaryResources.GetDouble(8)
                 Dim RP As Double = cp.Layers(BinaryResources.GetInt(0)).EL - ELbase
                 Dim zmax As Double = ReturnRPmaxFactor(mySoil) * RP
@@ -273,7 +273,7 @@ Partial Module FemPileAnalysis
                             'Define soil for sub stress analysis
                             il = cp.LayerIndexAtEL(ZC)
                             Dim adatta As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
-                            myClaysin(cp.Layers(il).a).CopyTo(adatta, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
+                            myClaysin(cp.Layers(il).SoilTypeIndex).CopyTo(adatta, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
                             UnitConversions.AdjustSoilForUndrainedState(UndraAnalysis, adatta, adatta)
 
                             'Define VERTICAL PRESSURE for stress analysis
@@ -290,7 +290,7 @@ Partial Module FemPileAnalysis
 
                             If Pmax2 < PMIN Then
                                 If SoilResults IsNot Nothing Then
-                                    SoilResults.SoilIndex = cp.Layers(il).a
+                                    SoilResults.SoilIndex = cp.Layers(il).SoilTypeIndex
                                     SoilResults.Elevation = zmax
                                     SoilResults.FrictionRatio = adatta.FrictionAngle
                                     SoilResults.Shear = adatta.Cohesion
@@ -313,7 +313,7 @@ Partial Module FemPileAnalysis
                             'Define soil for sub stress analysis
                             il = cp.LayerIndexAtEL(ZC)
                             Dim adatta As New EarthPressure.SoilLayer2(BinaryResources.GetInt(1) <> 0)
-                            myClaysin(cp.Layers(il).a).CopyTo(adatta, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
+                            myClaysin(cp.Layers(il).SoilTypeIndex).CopyTo(adatta, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
                             UnitConversions.AdjustSoilForUndrainedState(UndraAnalysis, adatta, adatta)
 
                             'Define VERTICAL PRESSURE for stress analysis

@@ -590,7 +590,7 @@ Partial Module FemPileAnalysis
                 ' Above or below the boring, Limits and EarthCoefficient keep their defaults.
                 If C > BinaryResources.GetInt(1) Then ' EL IS INSIDE BORING DEPTH
 
-                    TEMP_USER_CODES(CSL0.Layers(C).SoilIndex).CopyTo(Pts.Limits,
+                    TEMP_USER_CODES(CSL0.Layers(C).SoilTypeIndex).CopyTo(Pts.Limits,
                                                                      BinaryResources.GetInt(1) <> 0,
                                                                      BinaryResources.GetInt(1) <> 0)
 

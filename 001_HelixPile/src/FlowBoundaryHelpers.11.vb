@@ -577,7 +577,7 @@ Partial Module FlowBoundaryHelpers
 
         For i = im To selSoil.Layers.Count - 1
             ' Each layer's a must be a valid index into liMat.
-            SubSoil.Add(liMat(selSoil.Layers(i).a).ShearStiffnessZ)
+            SubSoil.Add(liMat(selSoil.Layers(i).SoilTypeIndex).ShearStiffnessZ)
         Next
 
 

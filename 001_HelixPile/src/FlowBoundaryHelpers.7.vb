@@ -414,11 +414,11 @@ Partial Module FlowBoundaryHelpers 'Water Module
             SUM = GetDouble(8)
 
             For i = GetInt(0) To t1
-                SUM += PLeft(i) / wg(esLeft.Layers(i).a).ShearStiffnessZ
+                SUM += PLeft(i) / wg(esLeft.Layers(i).SoilTypeIndex).ShearStiffnessZ
             Next
 
             For i = GetInt(0) To tpa_r_dnsl
-                SUM += PRight(i) / wg(esRight.Layers(i).a).ShearStiffnessZ
+                SUM += PRight(i) / wg(esRight.Layers(i).SoilTypeIndex).ShearStiffnessZ
             Next
 
             L = GetDouble(8)
@@ -562,7 +562,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
 
                                 If wAInput > SO.RES.EL(i) Then
 
-                                    runningsum_A = runningsum_A + (k * L * (Min(SO.RES.EL(i - GetInt(0)), wAInput) - SO.RES.EL(i)) / wg(esLeft.Layers(layer).a).ShearStiffnessZ)
+                                    runningsum_A = runningsum_A + (k * L * (Min(SO.RES.EL(i - GetInt(0)), wAInput) - SO.RES.EL(i)) / wg(esLeft.Layers(layer).SoilTypeIndex).ShearStiffnessZ)
 
                                     Dim L4 As Double = (runningsum_A - SO.RES.EL(i))
 
@@ -662,7 +662,7 @@ Partial Module FlowBoundaryHelpers 'Water Module
 
                                 If wB > SO.RES.EL(i) Then
 
-                                    runningsum_A = runningsum_A + k * L * (Min(SO.RES.EL(i - GetInt(0)), wB) - SO.RES.EL(i)) / wg(esRight.Layers(layer).a).ShearStiffnessZ
+                                    runningsum_A = runningsum_A + k * L * (Min(SO.RES.EL(i - GetInt(0)), wB) - SO.RES.EL(i)) / wg(esRight.Layers(layer).SoilTypeIndex).ShearStiffnessZ
 
                                     Dim L4 As Double = (runningsum_A - SO.RES.EL(i))
 

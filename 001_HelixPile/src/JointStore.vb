@@ -203,8 +203,8 @@ Module JointStore
             Stiffness *= U.Moment
 
             If DoRound Then
-                Strength = Math.Round(Strength, U.Decimals)
-                Stiffness = Math.Round(Stiffness, U.Decimals)
+                Strength = Math.Round(Strength, U.h)
+                Stiffness = Math.Round(Stiffness, U.h)
             End If
 
         End Sub

@@ -136,7 +136,7 @@ Partial Public Class LayerData
         Me.YCoordinateTextBox.Text = _boringList(BoringNo).Y
         Me.MaxValueBox.Text = _boringList(BoringNo).Z
         For j As Integer = 1 To kd
-            AddLDATArow(_boringList(BoringNo).Layers(j).EL, ModelInfo.Project3D.by(_boringList(BoringNo).Layers(j).a).
+            AddLDATArow(_boringList(BoringNo).Layers(j).EL, ModelInfo.Project3D.by(_boringList(BoringNo).Layers(j).SoilTypeIndex).
                         Name, _boringList(BoringNo).Layers(j).OCR, _boringList(BoringNo).Layers(j).Ko)
             _layerTable.AcceptChanges()
         Next
@@ -168,7 +168,7 @@ Partial Public Class LayerData
         Try
             For i = 1 To NumRows
                 _layerTable.BeginInit()
-                Me.AddLDATArow(_boringList(BoreNo).Layers(i).EL, ModelInfo.Project3D.by(_boringList(BoreNo).Layers(i).a).
+                Me.AddLDATArow(_boringList(BoreNo).Layers(i).EL, ModelInfo.Project3D.by(_boringList(BoreNo).Layers(i).SoilTypeIndex).
                             Name, _boringList(BoreNo).Layers(i).OCR, _boringList(BoreNo).Layers(i).Ko)
             Next
         Catch ex As Exception

@@ -81,9 +81,9 @@ Module LpclModule
                     ' The limits are stored for one unit system and scaled to the user's system by
                     ' the ratio of S factors. With factors 1 and 0.5, a limit of 100 becomes 200.
                     If units.UnitSystem <> BinaryResources.GetInt(3) Then
-                        lowLimit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).S
-                        midLimit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).S
-                        highLimit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).S
+                        lowLimit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
+                        midLimit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
+                        highLimit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
                     End If
 
                     ' Order matters here. The high curve also needs percentFines to pass two
@@ -107,8 +107,8 @@ Module LpclModule
                     ' These limits are scaled to the user's units the same way as the fine-soil
                     ' limits above.
                     If units.UnitSystem <> BinaryResources.GetInt(3) Then
-                        lowLimit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).S
-                        highLimit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).S
+                        lowLimit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
+                        highLimit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(units.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
                     End If
 
                     If inputValue <= lowLimit Then

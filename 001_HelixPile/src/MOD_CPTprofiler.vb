@@ -188,7 +188,7 @@ Module MOD_CPTprofiler
             For Each N In myL
                 For Each l In N.v
                     Dim myLayerC As New SoilLayer
-                    myLayerC.LayerIndx = N.soilType
+                    myLayerC.SoilTypeIndex = N.soilType
                     myLayerC.OCR = SL(N.soilType).OCR
                     myLayerC.Ko = SL(N.soilType).KoNC * (myLayerC.OCR ^ SL(N.soilType).nOCR)
                     ' Layer elevation is the boring top minus the profile's start depth. For Z =
@@ -450,7 +450,7 @@ Module MOD_CPTprofiler
                 SL(SL.Count - 1).Color = GetSystemColor(SL.Count - 1)
                 ' The elevation is rounded to 0.1, so layers closer than that share an elevation.
                 l.EL = Math.Round(ELref - s1(i).StartDepth, 1)
-                l.LayerIndx = SL.Count - 1
+                l.SoilTypeIndex = SL.Count - 1
                 ' OCR is floored at 1. For KoNC 0.5, OCR 4 and nOCR 0.5, Ko = 0.5 × 2 = 1.0.
                 l.OCR = Math.Max(s1(i).AverageSL.OCR, 1)
                 l.Ko = s1(i).AverageSL.KoNC * (l.OCR ^ s1(i).AverageSL.nOCR)

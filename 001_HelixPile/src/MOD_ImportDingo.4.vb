@@ -80,7 +80,7 @@ Partial Module MOD_ImportDingo
                             ' 100 and depth 2.5 give 97.5; a missing depth puts the layer at the
                             ' reference.
                             sl.EL = referentElevation - layer.TopDepth.GetValueOrDefault(0)
-                            sl.LayerIndx = ix
+                            sl.SoilTypeIndex = ix
                             sl.OCR = Math.Max(1, P3.Soils(ix).OCR)
                             sl.Ko = Ko_nOCR(P3.Soils(ix), sl.OCR)
                             bor.MyLayers.Add(sl)

@@ -131,7 +131,7 @@ Partial Module MOD_ImportFHWAdatabase
                             End If
                         End If
 
-                        layer.LayerIndx = currentSoilIndx
+                        layer.SoilTypeIndex = currentSoilIndx
 
                         ' OCR is never below 1. A missing or non-positive interpreted OCR falls
                         ' back to the soil's OCR.

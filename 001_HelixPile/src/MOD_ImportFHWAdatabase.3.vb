@@ -532,7 +532,7 @@ Partial Module MOD_ImportFHWAdatabase
         If P3.Soils.Count <= 1 AndAlso P3.Soils.Count > 0 Then
             Dim defaultLayer As New SoilLayer()
             defaultLayer.EL = groundElevation - 10.0  ' 10m thick layer
-            defaultLayer.LayerIndx = 1  ' Use first soil type (index 1 after default sand at 0)
+            defaultLayer.SoilTypeIndex = 1  ' Use first soil type (index 1 after default sand at 0)
             defaultLayer.OCR = 1.0      ' No overconsolidation
             defaultLayer.Ko = 0.5       ' Default lateral earth pressure coefficient
             defaultBoring.MyLayers.Add(defaultLayer)

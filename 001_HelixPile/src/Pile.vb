@@ -644,7 +644,7 @@ Friend Class Pile
                 Else
                     EL2 = c3.EL(j + 1)
                 End If
-                PlotRenderer.renderBox(strdx + fct.Width, stdZ + fct.Eccentricity, EL1 + fct.Length2, drawsizex, drawsizey, EL1 - EL2, BinaryResources.GetDouble(616), drawsizez, CountryLookup.Project3D.Sleeves(c3.Layers(j).a).Color)
+                PlotRenderer.renderBox(strdx + fct.Width, stdZ + fct.Eccentricity, EL1 + fct.Length2, drawsizex, drawsizey, EL1 - EL2, BinaryResources.GetDouble(616), drawsizez, CountryLookup.Project3D.Sleeves(c3.Layers(j).SoilTypeIndex).Color)
 
             Next
 

@@ -163,7 +163,7 @@ Friend Module PileAdhesionModule
 			Dim adhesion10, adhesion40 As Double
 			Dim v As Double = OverBurden
 			If proj.UnitSystem > BinaryResources.GetInt(0) Then
-				v = v * (UnitConversions.MaterialTable(proj.UnitSystem - BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).S)
+				v = v * (UnitConversions.MaterialTable(proj.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus)
 			End If
 			Select Case PileConstructionMat
 				Case 0, 4, 5, BinaryResources.GetInt(20)
@@ -186,7 +186,7 @@ Friend Module PileAdhesionModule
 				Pile_Adhesion = Pile_Adhesion * (v / BinaryResources.GetDouble(4263))
 			End If
 			If proj.UnitSystem > BinaryResources.GetInt(0) Then
-				Pile_Adhesion = Pile_Adhesion * (UnitConversions.MaterialTable(BinaryResources.GetInt(1)).S / UnitConversions.MaterialTable(proj.UnitSystem - BinaryResources.GetInt(0)).S)
+				Pile_Adhesion = Pile_Adhesion * (UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus / UnitConversions.MaterialTable(proj.UnitSystem - BinaryResources.GetInt(0)).SectionModulus)
 			End If
 
 		End Function

@@ -629,7 +629,7 @@ Partial Module PileAnalysisModule3
                             Adhere = BinaryResources.GetDouble(2733)
                         End If
                         If CountryLookup.GeneralInfo().UnitSystem > BinaryResources.GetInt(3) Then
-                            Adhere = Math.Round(BinaryResources.GetDouble(2733) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - BinaryResources.GetInt(0)).S, CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(0))
+                            Adhere = Math.Round(BinaryResources.GetDouble(2733) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - BinaryResources.GetInt(0)).SectionModulus, CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(0))
                         End If
 
                         Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Adhere) & CountryLookup.GeneralInfo().c & ": Constant Value for All Cases"
@@ -831,7 +831,7 @@ Partial Module PileAnalysisModule3
                         Adhere = BinaryResources.GetDouble(2733)
                     End If
                     If CountryLookup.GeneralInfo().UnitSystem > BinaryResources.GetInt(3) Then
-                        Adhere = Math.Round(BinaryResources.GetDouble(2733) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - BinaryResources.GetInt(0)).S, CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(0))
+                        Adhere = Math.Round(BinaryResources.GetDouble(2733) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - BinaryResources.GetInt(0)).SectionModulus, CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(0))
                     End If
 
                     Table_AsData(BinaryResources.GetInt(0), Row) = CStr(Adhere) & CountryLookup.GeneralInfo().c & ": Constant Value for All Cases"

@@ -59,7 +59,7 @@ Partial Module PileAnalysisModule4
                 Case 2
                     Dim CmultM As Double = BinaryResources.GetDouble(974)
                     If CountryLookup.GeneralInfo().UnitSystem = 3 Then CmultM = BinaryResources.GetDouble(2733)
-                    If CountryLookup.GeneralInfo().UnitSystem > 3 Then CmultM = Math.Round(BinaryResources.GetDouble(2733) * UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).S, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 1)
+                    If CountryLookup.GeneralInfo().UnitSystem > 3 Then CmultM = Math.Round(BinaryResources.GetDouble(2733) * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - 1).SectionModulus, CountryLookup.Project3D.GeneralInfo.RoundingDigits + 1)
                     ResultsDS.Add_SimpleText(TextDecoder.Decode("", 62834))
                     ResultsDS.Add_TwoParameterFraction(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 59609), CStr(CmultM) & CountryLookup.GeneralInfo().Grade, "", TextDecoder.Decode("", 61429), TextDecoder.Decode("", 62358), TextDecoder.Decode("", 61793), TextDecoder.Decode("", 62109))
                     ResultsDS.Add_SimpleText(TextDecoder.Decode("", 60785))

@@ -97,7 +97,7 @@ Partial Friend Module PileAnalysisModule4
                     Dim KsatmMPa As Double = BinaryResources.GetDouble(974)
 
                     If CountryLookup.GeneralInfo().UnitSystem = BinaryResources.GetInt(3) Then KsatmMPa = BinaryResources.GetDouble(2733)
-                    If CountryLookup.GeneralInfo().UnitSystem > BinaryResources.GetInt(3) Then KsatmMPa = Math.Round(BinaryResources.GetDouble(2733) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - BinaryResources.GetInt(0)).S, CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(0))
+                    If CountryLookup.GeneralInfo().UnitSystem > BinaryResources.GetInt(3) Then KsatmMPa = Math.Round(BinaryResources.GetDouble(2733) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - BinaryResources.GetInt(0)).SectionModulus, CountryLookup.Project3D.GeneralInfo.RoundingDigits + BinaryResources.GetInt(0))
                     Report_1.Add_SimpleText(TextDecoder.Decode("", 62613))
                     Report_1.Add_TwoParameterFraction(GeometryHelpers.ConfigTextSeven, TextDecoder.Decode("", 60049), CStr(KsatmMPa) & CountryLookup.GeneralInfo().Grade, "", TextDecoder.Decode("", 63488), TextDecoder.Decode("", 57885), TextDecoder.Decode("", 63094), TextDecoder.Decode("", 62571))
                     Report_1.Add_SimpleText(TextDecoder.Decode("", 59477))

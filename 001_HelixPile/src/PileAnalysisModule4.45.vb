@@ -62,7 +62,7 @@ Partial Module PileAnalysisModule4
                     Else
                         ceiling = bor1.EL(i + BinaryResources.GetInt(0))
                     End If
-                    .addSoilLayer(Prj.Sleeves(bor1.Layers(i).SoilIndex), floor, ceiling)
+                    .addSoilLayer(Prj.Sleeves(bor1.Layers(i).SoilTypeIndex), floor, ceiling)
                 Next
             End With
 

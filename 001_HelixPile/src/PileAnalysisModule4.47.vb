@@ -149,7 +149,7 @@ Partial Module PileAnalysisModule4
                     Else
                         layerBottom = CSng(boring.EL(layerIndex + 1))
                     End If
-                    Call pileSoilModel.addSoilLayer(soilLayers(boring.Layers(layerIndex).SoilIndex), layerTop, layerBottom)
+                    Call pileSoilModel.addSoilLayer(soilLayers(boring.Layers(layerIndex).SoilTypeIndex), layerTop, layerBottom)
                 Next
                 ' The correction is referenced to the top of the first layer of the boring.
                 If pySettings(pileIndex).Multipliers.IgnoreGeorgiadisCorrect = False Then Call pileSoilModel.ImplementGeorgiadisCorrection(boring.EL(1))

@@ -175,7 +175,7 @@ Partial Module PileAnalysisModule4
                     End If
                     ' Layer properties are looked up through s.Layers(MyLayer).a, not by the loop
                     ' index.
-                    TimorProgram.addSoilLayer(CinaticLayers(s.Layers(MyLayer).a), tL, tU)
+                    TimorProgram.addSoilLayer(CinaticLayers(s.Layers(MyLayer).SoilTypeIndex), tL, tU)
                 Next
 
                 If SoilProperties(mpi).Multipliers.IgnoreGeorgiadisCorrect = False Then

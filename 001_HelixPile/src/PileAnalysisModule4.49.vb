@@ -163,7 +163,7 @@ Partial Module PileAnalysisModule4
                     Else
                         bot_ = bor.EL(lcrow + BinaryResources.GetInt(0))
                     End If
-                    clsa.addSoilLayer(VR(bor.Layers(lcrow).Index), top_, bot_)
+                    clsa.addSoilLayer(VR(bor.Layers(lcrow).SoilTypeIndex), top_, bot_)
                 Next
 
                 ' The correction is referenced to the top elevation of the boring.

@@ -136,10 +136,10 @@ Partial Module PileAnalysisModule4
                             ElseIf xright > RefPile.CoordZ And xleft >= RefPile.CoordZ - lenT Then
                                 Kv = (RefPile.CoordZ - xleft) / lenT
                             End If
-                            sk += Kv * Layers(myboring.Layers(i).iSoIl).PoissonRatio
-                            Esoil += Kv * Layers(myboring.Layers(i).iSoIl).ElasticModulus
+                            sk += Kv * Layers(myboring.Layers(i).SoilTypeIndex).PoissonRatio
+                            Esoil += Kv * Layers(myboring.Layers(i).SoilTypeIndex).ElasticModulus
                             If xright >= RefPile.CoordZ - lenT And xleft < RefPile.CoordZ - lenT Then
-                                SPower = Layers(myboring.Layers(i).iSoIl).ElasticModulus
+                                SPower = Layers(myboring.Layers(i).SoilTypeIndex).ElasticModulus
                             End If
                         Next
 

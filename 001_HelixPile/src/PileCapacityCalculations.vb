@@ -9,7 +9,7 @@ Module PileCapacityCalculations
             AbminderungsFaktorSandMeyerhof /= (0.4352 + Math.Sin(phiK))
 
             Dim NFactorClayCreep As Double = 80
-            If info.UnitSystem <> 2 Then NFactorClayCreep *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(info.UnitSystem - 1).S
+            If info.UnitSystem <> 2 Then NFactorClayCreep *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(info.UnitSystem - 1).SectionModulus
             Dim m As Double = 0.4352
             If stage_iPfAv > 20 Then m = BcoeffCalculation((allpointsPfb / allpointsPfa) ^ 10, HkMiddleOfSubLayer * allpointsPfa / allpointsPfb)
             Dim NQFactorNormal As Double = Return_factor_alphaP_Sands_GravellySands_Clays(Id_SandGroup, Id_subSubLayer)
@@ -64,7 +64,7 @@ Module PileCapacityCalculations
         Public Function return_factor_alphaS_ClaySilt(ByVal Id_subSubLayer As Integer, ByVal PointerToPastNeighbourOfAverage_NeighbourEffFrictionAngle As Double, ByRef info As ProjectInfoHelper.ProjectInfo2) As Double
             Dim AlphaS As Double = 4.52 'JONG & De GRANT
             Dim DecisivDepth As Double = 117.5 'MPa
-            If info.UnitSystem <> 2 Then DecisivDepth *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(info.UnitSystem - 1).S
+            If info.UnitSystem <> 2 Then DecisivDepth *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(info.UnitSystem - 1).SectionModulus
             If Id_subSubLayer = 1 Then
                 If PointerToPastNeighbourOfAverage_NeighbourEffFrictionAngle > DecisivDepth Then
                     AlphaS = 2.56 'Ticino Clay

@@ -479,7 +479,7 @@ Partial Module PileDesignMethods
             Dim RRR As Double = BinaryResources.GetDouble(9)
             Dim YYValu As Double = PressVal
             If objCongig.UnitSystem <> UnitSystem Then
-                RRR = UnitConversions.MaterialTable(objCongig.UnitSystem - BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(UnitSystem - BinaryResources.GetInt(0)).S
+                RRR = UnitConversions.MaterialTable(objCongig.UnitSystem - BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(UnitSystem - BinaryResources.GetInt(0)).SectionModulus
                 YYValu *= RRR
             End If
             If UsePathModel Then

@@ -639,9 +639,9 @@ Partial Module PileJsonExport
                 Dim strength As New Dictionary(Of String, Object)
                 layerData.Add("Strength", strength)
                 '-------
-                Dim isLongTerm As Boolean = soilLayers(boring.Layers(i).a).IsUndrainedState(designSection.Stages(0).UndrainedAnalysis)
+                Dim isLongTerm As Boolean = soilLayers(boring.Layers(i).SoilTypeIndex).IsUndrainedState(designSection.Stages(0).UndrainedAnalysis)
 
-                layerData.Add("ProfileSoil", soilLayers(boring.Layers(i).a).GenerateSoilJSON(isLongTerm))
+                layerData.Add("ProfileSoil", soilLayers(boring.Layers(i).SoilTypeIndex).GenerateSoilJSON(isLongTerm))
 
                 profile.Add(layerData)
             Next

@@ -381,7 +381,7 @@ Module SectionLibrary
 
                 Area = Math.Round(Area, u.m + 1)
                 MomentOfInertiaXX = Math.Round(MomentOfInertiaXX, u.r + 1)
-                SectionModulusXX = Math.Round(SectionModulusXX, u.s + 1)
+                SectionModulusXX = Math.Round(SectionModulusXX, u.Code11 + 1)
                 RadiusOfGyrationX = Math.Round(RadiusOfGyrationX, u.i + 1)
 
                 McapULT = Math.Round(McapULT, u.q + 1)

@@ -764,9 +764,9 @@ Partial Class SectionRenderer
             layerHatch._solidFill = BinaryResources.GetInt(0)
             layerHatch.ShowBorder = BinaryResources.GetInt(0)
             layerHatch._patternScale = BinaryResources.GetDouble(2)
-            layerHatch._patternName = CStr(DxfColors.getClosestDXFcolorByRGB(Me.Project.HatchItems(theBoringLocationpPointer.Layers(i).a).Color))
+            layerHatch._patternName = CStr(DxfColors.getClosestDXFcolorByRGB(Me.Project.HatchItems(theBoringLocationpPointer.Layers(i).SoilTypeIndex).Color))
 
-            Dim theDepthTable As New HelixPile.ObbeNia.sTable(New HelixPile.ObbeNia.sVertexType(textPoint.X, theBoringLocationpPointer.Layers(i).EL, BinaryResources.GetDouble(8)), scaleFactor, BoringWidth, BinaryResources.GetInt(0), Me.Project.HatchItems(theBoringLocationpPointer.Layers(i).a).Name, _dimensionLayer, CStr(BinaryResources.GetInt(18)))
+            Dim theDepthTable As New HelixPile.ObbeNia.sTable(New HelixPile.ObbeNia.sVertexType(textPoint.X, theBoringLocationpPointer.Layers(i).EL, BinaryResources.GetDouble(8)), scaleFactor, BoringWidth, BinaryResources.GetInt(0), Me.Project.HatchItems(theBoringLocationpPointer.Layers(i).SoilTypeIndex).Name, _dimensionLayer, CStr(BinaryResources.GetInt(18)))
             theDepthTable.DrawGridLines = BinaryResources.GetInt(1)
             theDepthTable.ShowBackground = BinaryResources.GetInt(1)
             groupEntities.addTable(theDepthTable)
@@ -877,7 +877,7 @@ Partial Class SectionRenderer
 
         theGroundHatch._solidFill = BinaryResources.GetInt(0)
         Dim b0 As BoringHelpers.Boring = Me.Project.TextItems(thisSection.BoringIndex)
-        theGroundHatch._patternName = CStr(DxfColors.getClosestDXFcolorByRGB(Me.Project.HatchItems(b0.Layers(BinaryResources.GetInt(1)).a).Color))
+        theGroundHatch._patternName = CStr(DxfColors.getClosestDXFcolorByRGB(Me.Project.HatchItems(b0.Layers(BinaryResources.GetInt(1)).SoilTypeIndex).Color))
         theGroundHatch.color = theGroundHatch._patternName
         Dim theGroundPolys As New List(Of HelixPile.ObbeNia.sPolylineType)
         theGroundPolys.Add(theGroundHatch)
@@ -895,10 +895,10 @@ Partial Class SectionRenderer
             theGroundPolys = theRightPoly.splitByLine(theBoundingLine)
             Dim extr = theGroundPolys.Count - BinaryResources.GetInt(0)
             For subPoly As Integer = BinaryResources.GetInt(0) To extr
-                theGroundPolys(subPoly).color = CStr(DxfColors.getClosestDXFcolorByRGB(Me.Project.HatchItems(b0.Layers(i).a).Color))
+                theGroundPolys(subPoly).color = CStr(DxfColors.getClosestDXFcolorByRGB(Me.Project.HatchItems(b0.Layers(i).SoilTypeIndex).Color))
 
             Next
-            theGroundPolys(BinaryResources.GetInt(1)).color = CStr(DxfColors.getClosestDXFcolorByRGB(Me.Project.HatchItems(b0.Layers(i + BinaryResources.GetInt(0)).a).Color))
+            theGroundPolys(BinaryResources.GetInt(1)).color = CStr(DxfColors.getClosestDXFcolorByRGB(Me.Project.HatchItems(b0.Layers(i + BinaryResources.GetInt(0)).SoilTypeIndex).Color))
         Next
         Dim extr0 = theGroundPolys.Count - BinaryResources.GetInt(0)
         For subPoly As Integer = BinaryResources.GetInt(1) To extr0

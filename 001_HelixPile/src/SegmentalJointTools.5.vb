@@ -142,22 +142,22 @@ Partial Module SegmentalJointTools
         End Function
 
         Public Sub ModifyUnits(ByRef U As UnitConversions.UnitConversion, ByVal DoRound As Boolean)
-            Joint_L *= U.LengthFactor
-            Internal_hr *= U.LengthFactor
-            Internal_t *= U.LengthFactor
-            Internal_slant *= U.LengthFactor
-            Internal_Chamfer *= U.LengthFactor
-            Internal_ChamferT *= U.LengthFactor
-            External_hr *= U.LengthFactor
-            External_t *= U.LengthFactor
-            External_slantOut *= U.LengthFactor
-            External_slantIn *= U.LengthFactor
-            External_hst *= U.LengthFactor
-            External_tOUT *= U.LengthFactor
-            External_hInsert *= U.LengthFactor
-            External_tInsert *= U.LengthFactor
-            External_Chamfer *= U.LengthFactor
-            rConvex *= U.LengthFactor
+            Joint_L *= U.L
+            Internal_hr *= U.L
+            Internal_t *= U.L
+            Internal_slant *= U.L
+            Internal_Chamfer *= U.L
+            Internal_ChamferT *= U.L
+            External_hr *= U.L
+            External_t *= U.L
+            External_slantOut *= U.L
+            External_slantIn *= U.L
+            External_hst *= U.L
+            External_tOUT *= U.L
+            External_hInsert *= U.L
+            External_tInsert *= U.L
+            External_Chamfer *= U.L
+            rConvex *= U.L
             If DoRound Then
                 Joint_L = Math.Round(Joint_L, U.Precision)
                 Internal_hr = Math.Round(Internal_hr, U.Precision)

@@ -104,7 +104,7 @@ Partial Module SegmentalJointTools
 
 
             MinSegmentEccentricity *= U.Dx
-            If DoRound Then MinSegmentEccentricity = Math.Round(MinSegmentEccentricity, U.Decimals + 2)
+            If DoRound Then MinSegmentEccentricity = Math.Round(MinSegmentEccentricity, U.h + 2)
         End Sub
     End Class
 

@@ -269,7 +269,7 @@ Partial Module SeismicCalculations
             Dim EstimateIt As Boolean = False
             If a_FND.UseSprings Then
                 For i1 = 1 To SoilArray.Nlayers()
-                    If SoilSeparators.Item(SoilArray.Layers(i1).a).SoilType = 1 Then
+                    If SoilSeparators.Item(SoilArray.Layers(i1).SoilTypeIndex).SoilType = 1 Then
                         EstimateIt = True
                         Exit For
                     End If

@@ -675,7 +675,7 @@ Partial Module SettlementFitting
             Dim area_pileTop As Double = BinaryResources.GetDouble(8), area_pileBottom As Double = BinaryResources.GetDouble(672), endZ As Double = BinaryResources.GetDouble(672)
 
             For i As Integer = BinaryResources.GetInt(0) To neu_outpt.Layers.Count - BinaryResources.GetInt(0)
-                If neu_Segs(neu_outpt.Layers(i).a).Name = area_Check.Name Then
+                If neu_Segs(neu_outpt.Layers(i).SoilTypeIndex).Name = area_Check.Name Then
                     area_pileTop = neu_outpt.Layers(i).EL
                     If i < neu_outpt.Layers.Count - BinaryResources.GetInt(0) Then
                         area_pileBottom = neu_outpt.Layers(i + BinaryResources.GetInt(0)).EL

@@ -59,12 +59,12 @@ Partial Module SettlementFitting
             Else
                 ' Alternative 1: Using XYZ coordinates directly
                 Dim layerAboveID As Integer = UnitConversions.LayerAt_XYZ_Simple(targetLayerID, 0.0, groundLevel - BinaryResources.GetDouble(241), ntvdic, FEMmodel)
-                If layerAboveID >= 0 Then layersToMutate.Add(ntvdic.Layers(layerAboveID).LayerID)
+                If layerAboveID >= 0 Then layersToMutate.Add(ntvdic.Layers(layerAboveID).SoilTypeIndex)
                 Dim layerUnderID As Integer = UnitConversions.LayerAt_XYZ_Simple(targetLayerID, 0.0, sandThreshold, ntvdic, FEMmodel)
-                If layerUnderID >= 0 AndAlso Not layersToMutate.Contains(ntvdic.Layers(layerUnderID).LayerID) Then layersToMutate.Add(ntvdic.Layers(layerUnderID).LayerID)
+                If layerUnderID >= 0 AndAlso Not layersToMutate.Contains(ntvdic.Layers(layerUnderID).SoilTypeIndex) Then layersToMutate.Add(ntvdic.Layers(layerUnderID).SoilTypeIndex)
                 For i = 1 To ntvdic.Layers.Count - 1
                     If ntvdic.Layers(i).EL >= groundLevel = False And ntvdic.Layers(i).EL < groundLevel Then
-                        If layersToMutate.Contains(ntvdic.Layers(i).LayerID) = False Then layersToMutate.Add(ntvdic.Layers(i).LayerID)
+                        If layersToMutate.Contains(ntvdic.Layers(i).SoilTypeIndex) = False Then layersToMutate.Add(ntvdic.Layers(i).SoilTypeIndex)
                     End If
                 Next i
             End If
@@ -226,7 +226,7 @@ Partial Module SettlementFitting
                     Dim tempLayerID As Integer = UnitConversions.LayerAt_XYZ_Simple(targetLayerID, 0.0, elevation, ntvdic, FEMmodel)
 
                     If tempLayerID > 0 Then
-                        Dim foundLayerID As Integer = ntvdic.Layers(tempLayerID).LayerID
+                        Dim foundLayerID As Integer = ntvdic.Layers(tempLayerID).SoilTypeIndex
                         If foundLayerID >= 0 AndAlso foundLayerID < solutions.Count AndAlso solutions(foundLayerID).UseInVariation AndAlso Not layersToMutate.Contains(foundLayerID) Then
                             layersToMutate.Add(foundLayerID)
                         End If

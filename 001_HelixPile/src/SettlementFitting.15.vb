@@ -185,19 +185,19 @@ Partial Friend Module SettlementFitting
             Else
                 Dim layerAbove = UnitConversions.LayerAt_XYZ_Simple(pointIndex, BinaryResources.GetDouble(8), zGW - BinaryResources.GetDouble(241), layers, CDict)
                 If layerAbove >= 0 Then
-                    layersToMutate.Add(layers.Layers(layerAbove).a)
+                    layersToMutate.Add(layers.Layers(layerAbove).SoilTypeIndex)
                 End If
 
                 Dim layer = UnitConversions.LayerAt_XYZ_Simple(pointIndex, BinaryResources.GetDouble(8), Z, layers, CDict)
                 If layer >= 0 Then
-                    If Not layersToMutate.Contains(layers.Layers(layer).a) Then
-                        layersToMutate.Add(layers.Layers(layer).a)
+                    If Not layersToMutate.Contains(layers.Layers(layer).SoilTypeIndex) Then
+                        layersToMutate.Add(layers.Layers(layer).SoilTypeIndex)
                     End If
                 End If
 
                 For j = 1 To layers.Layers.Count - 1
-                    If (Not (layers.Layers(j).EL >= zGW)) = False And layers.Layers(j).EL < zGW AndAlso Not layersToMutate.Contains(layers.Layers(j).a) Then
-                        layersToMutate.Add(layers.Layers(j).a)
+                    If (Not (layers.Layers(j).EL >= zGW)) = False And layers.Layers(j).EL < zGW AndAlso Not layersToMutate.Contains(layers.Layers(j).SoilTypeIndex) Then
+                        layersToMutate.Add(layers.Layers(j).SoilTypeIndex)
                     End If
                 Next
             End If

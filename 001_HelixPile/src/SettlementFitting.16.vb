@@ -294,7 +294,7 @@ Partial Friend Module SettlementFitting
 
                 ' If segment falls within a valid soil layer
                 If layerIndex >= 0 And layerIndex < targetBore.Layers.Count Then
-                    Dim soilType As Integer = targetBore.Layers(layerIndex).a
+                    Dim soilType As Integer = targetBore.Layers(layerIndex).SoilTypeIndex
                     If result.ContainsKey(soilType) Then
                         result(soilType) += segmentLength
                     Else
@@ -321,7 +321,7 @@ Partial Friend Module SettlementFitting
 
             ' Convert to soil type index if valid
             If layerIndex >= 0 And layerIndex < targetBore.Layers.Count Then
-                Return targetBore.Layers(layerIndex).a
+                Return targetBore.Layers(layerIndex).SoilTypeIndex
             Else
                 Return -1 ' Invalid index
             End If

@@ -91,7 +91,7 @@ Partial Module SettlementFitting
                 Dim IndependentLayerNo As Integer = UnitConversions.LayerAt_XYZ_Simple(BoringNumber, 0.0, SearchElevation, Borings, Project)
 
                 If IndependentLayerNo > 0 Then
-                    Dim JsonLayerNo As Integer = Borings.Layers(IndependentLayerNo).a
+                    Dim JsonLayerNo As Integer = Borings.Layers(IndependentLayerNo).SoilTypeIndex
                     If JsonLayerNo >= 0 AndAlso JsonLayerNo < TestSoil.Count AndAlso TestSoil(JsonLayerNo).UseInVariation Then
                         LayerMatches(JsonLayerNo) = IndependentLayerNo
                     End If

@@ -84,7 +84,7 @@ Partial Module SettlementFitting
                 For d1 As Double = GetDouble(8) To DepthOpenCut Step GetDouble(17)
                     Dim lNo = LayerAt_XYZ_Simple(GetInt(1), GetDouble(8), d1, m, Nothing)
                     If lNo <= GetInt(1) Then Continue For
-                    Dim li = m.Layers(lNo).a
+                    Dim li = m.Layers(lNo).SoilTypeIndex
                     If li < GetInt(1) OrElse li >= c.Count OrElse Not c(li).UseInVariation Then Continue For
                     Soils(li) = lNo
                 Next

@@ -330,8 +330,8 @@ Partial Module ShearDesign
                 fc = fc * UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).StressFactor / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).StressFactor
                 Fy = Fy * UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).StressFactor / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).StressFactor
 
-                b_w = b_w * UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).LengthFactor / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).LengthFactor
-                s1 = s1 * UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).LengthFactor / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).LengthFactor
+                b_w = b_w * UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).L
+                s1 = s1 * UnitConversions.MaterialTable(p.UnitSystem - BinaryResources.GetInt(0)).L / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).L
             End If
 
             f.Add_SimpleText(TEXT_NCST)

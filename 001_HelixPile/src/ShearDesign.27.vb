@@ -123,7 +123,7 @@ Partial Module ShearDesign
                         Dim absoluteMin As Double = BinaryResources.GetDouble(1872)
 
                         If project.UnitSystem <> BinaryResources.GetInt(3) Then
-                            absoluteMin = absoluteMin * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).A / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).A
+                            absoluteMin = absoluteMin * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).CrossSectionArea / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).CrossSectionArea
                             absoluteMin = System.Math.Round(absoluteMin, project.Precision)
                         End If
 

@@ -168,7 +168,7 @@ Partial Friend Module ShearDesign
 
                 points.Add_ThreeParameterMerge("A_{s_min}", "3.√f'c.Atensile", "=", "=", "", TextDecoder.Decode("", 62181), "", "=", TextDecoder.Decode("", 59174), TextDecoder.Decode("", 61365), TextDecoder.Decode("", 57421), TextDecoder.Decode("", 59171), TextDecoder.Decode("", 63388), "", "", Math.Round(Asmin1, IOS.Precision + BinaryResources.GetInt(0)), IOS.Texture & TextDecoder.Decode("", 62181))
                 S = fy * UnitConversions.MaterialTable(IOS.UnitSystem - BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).d
-                Dim A1 = UnitConversions.MaterialTable(IOS.UnitSystem - BinaryResources.GetInt(0)).A / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).A
+                Dim A1 = UnitConversions.MaterialTable(IOS.UnitSystem - BinaryResources.GetInt(0)).CrossSectionArea / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).CrossSectionArea
                 Dim Asmin2 As Double = BinaryResources.GetDouble(137) * Atension * A1 / (S * BinaryResources.GetDouble(86))
                 points.Add_TwoParameterFractionExtended("d_{ref}", "2.Atensile.bc", "bc.N.dbl", "", "", TextDecoder.Decode("", 59171), TextDecoder.Decode("", 61799), "", Math.Round(Asmin2, BinaryResources.GetInt(2)), "mm")
                 Asmin2 *= BinaryResources.GetDouble(9) / A1

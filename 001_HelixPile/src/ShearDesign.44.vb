@@ -49,7 +49,7 @@ Partial Module ShearDesign
                 nHc *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).d / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).d
                 nEc *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).pak / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).pak
                 fPc *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).pak / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).pak
-                nTTensionZone *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).A / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).A
+                nTTensionZone *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).CrossSectionArea / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).CrossSectionArea
                 nfw *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).D / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).D
                 mMu *= UnitConversions.MaterialTable(D.UnitSystem - BinaryResources.GetInt(0)).M / UnitConversions.MaterialTable(BinaryResources.GetInt(1)).M
             End If

@@ -88,7 +88,7 @@ Partial Module ShearDesign
 
                 fc_ratio = fc_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).StressFactor / UnitConversions.MaterialTable(1).StressFactor
                 bv_ratio = bv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).ForceFactor / UnitConversions.MaterialTable(1).ForceFactor
-                dv_ratio = dv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).A / UnitConversions.MaterialTable(1).A
+                dv_ratio = dv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).CrossSectionArea / UnitConversions.MaterialTable(1).CrossSectionArea
                 Av_ratio = Av_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).D / UnitConversions.MaterialTable(1).D
             End If
 
@@ -127,7 +127,7 @@ Partial Module ShearDesign
 
                 fc_ratio = fc_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).StressFactor / UnitConversions.MaterialTable(1).StressFactor
                 bv_ratio = bv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).ForceFactor / UnitConversions.MaterialTable(1).ForceFactor
-                dv_ratio = dv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).A / UnitConversions.MaterialTable(1).A
+                dv_ratio = dv_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).CrossSectionArea / UnitConversions.MaterialTable(1).CrossSectionArea
                 Av_ratio = Av_ratio * UnitConversions.MaterialTable(Fpc.UnitSystem - 1).D / UnitConversions.MaterialTable(1).D
             End If
 
@@ -187,7 +187,7 @@ Partial Module ShearDesign
             FileOut.Add_SimpleEqual("AvMin", "Avmin", "0.06" & "In" & Math.Round(minAv, 2), "mm²")
             If F.UnitSystem > 1 Then
 
-                minAv = minAv * UnitConversions.MaterialTable(1).A / UnitConversions.MaterialTable(F.UnitSystem - 1).A
+                minAv = minAv * UnitConversions.MaterialTable(1).CrossSectionArea / UnitConversions.MaterialTable(F.UnitSystem - 1).CrossSectionArea
 
 
                 FileOut.Add_SimpleEqual("AvMin", "Avmin", Math.Round(minAv, F.Precision + 1), F.Texture)

@@ -39,7 +39,7 @@ Partial Module SlopeStability
                 vHP_el = VerticalLine.Layers(i).EL
             End If
 
-            MainMatId = VerticalLine.Layers(i).a
+            MainMatId = VerticalLine.Layers(i).SoilTypeIndex
             tx &= mt & TextDecoder.Decode("", 58208) & CStr(i) & TextDecoder.Decode("", 60631) & CStr(MainMatId) & TextDecoder.Decode("", 58495) & MatsList(MainMatId).Name & TextDecoder.Decode("", 57963)
             If Not hide_FR Then
                 tx &= mt & mt & TextDecoder.Decode("", 59277) & txt_sep & CStr(i) & TextDecoder.Decode("", 61020) & CStr(vHP_el) & TextDecoder.Decode("", 57963)

@@ -339,7 +339,7 @@ Partial Module SlopeStability
         Dim ConductingLayer = nLayer
 
         Dim ToUnitWeightCorrection As Double = BinaryResources.GetDouble(86)
-        If nStage >= 2 Then ToUnitWeightCorrection = BinaryResources.GetDouble(9) * UnitConversions.MaterialTable(1).G / UnitConversions.MaterialTable(nStage - 1).G
+        If nStage >= 2 Then ToUnitWeightCorrection = BinaryResources.GetDouble(9) * UnitConversions.MaterialTable(1).Gravity / UnitConversions.MaterialTable(nStage - 1).Gravity
 
         StringOutput &= "CHANGE" & "  " _
                        & "SOIL" & "  " _
@@ -359,7 +359,7 @@ Partial Module SlopeStability
         Dim ConductingLayer = nLayer
 
         Dim ToUnitWeightCorrection As Double = BinaryResources.GetDouble(86)
-        If nStage >= 2 Then ToUnitWeightCorrection = BinaryResources.GetDouble(9) * UnitConversions.MaterialTable(1).G / UnitConversions.MaterialTable(nStage - 1).G
+        If nStage >= 2 Then ToUnitWeightCorrection = BinaryResources.GetDouble(9) * UnitConversions.MaterialTable(1).Gravity / UnitConversions.MaterialTable(nStage - 1).Gravity
 
         StringOutput &= "CHANGE" & "  " _
                        & "SOIL" & "  " _
@@ -379,7 +379,7 @@ Partial Module SlopeStability
         Dim ConductingLayer = nLayer
 
         Dim ToUnitWeightCorrection As Double = BinaryResources.GetDouble(86)
-        If nStage >= 2 Then ToUnitWeightCorrection = BinaryResources.GetDouble(9) * UnitConversions.MaterialTable(1).G / UnitConversions.MaterialTable(nStage - 1).G
+        If nStage >= 2 Then ToUnitWeightCorrection = BinaryResources.GetDouble(9) * UnitConversions.MaterialTable(1).Gravity / UnitConversions.MaterialTable(nStage - 1).Gravity
 
         StringOutput &= "CHANGE" & "  " _
                        & "SOIL" & "  " _

@@ -46,7 +46,7 @@ Partial Module SlopeStability
                         Else
                             SuT = BinaryResources.GetDouble(17) * (cntMod.Layers(ProjectTypeIndex).EL + cntMod.Layers(ProjectTypeIndex + BinaryResources.GetInt(0)).EL)
                         End If
-                        Dim Curr_Su As ProfileStore.ProfilePoint = UnitConversions.ReturnSuProfilePointAtEL(pz, cntMod.Layers(ProjectTypeIndex).a, cntMod, sp, SuT, SuProfileList)
+                        Dim Curr_Su As ProfileStore.ProfilePoint = UnitConversions.ReturnSuProfilePointAtEL(pz, cntMod.Layers(ProjectTypeIndex).SoilTypeIndex, cntMod, sp, SuT, SuProfileList)
                         If Curr_Su IsNot Nothing Then Sul = Curr_Su.SuValue
                     End If
                 End If
@@ -83,7 +83,7 @@ Partial Module SlopeStability
                         Else
                             SuT = BinaryResources.GetDouble(17) * (cntMod.Layers(ProjectTypeIndex).EL + cntMod.Layers(ProjectTypeIndex + BinaryResources.GetInt(0)).EL)
                         End If
-                        Dim Curr_Su As ProfileStore.ProfilePoint = UnitConversions.ReturnSuProfilePointAtEL(pz, cntMod.Layers(ProjectTypeIndex).a, cntMod, sp, SuT, SuProfileList)
+                        Dim Curr_Su As ProfileStore.ProfilePoint = UnitConversions.ReturnSuProfilePointAtEL(pz, cntMod.Layers(ProjectTypeIndex).SoilTypeIndex, cntMod, sp, SuT, SuProfileList)
                         If Curr_Su IsNot Nothing Then KaCV_stab = Curr_Su.SuValue
                     End If
                 End If

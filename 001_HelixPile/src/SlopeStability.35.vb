@@ -165,7 +165,7 @@ Partial Module SlopeStability
                 ActiveConstructionPhase.EL(i + 1)
             End If
             If cv.IsIntersected(X0) Then
-                loSPid = ActiveConstructionPhase.Layers(i).a
+                loSPid = ActiveConstructionPhase.Layers(i).SoilTypeIndex
                 loSPid0 = loSPid
                 For j As Integer = 0 To MaxStageNumber
                     If cv.GetActiveState(j) Then
@@ -195,8 +195,8 @@ Partial Module SlopeStability
         ReDim Eact(0 To ConstructionPhase_active.Nlayers)
         ReDim Kzact(0 To ConstructionPhase_active.Nlayers)
         For i As Integer = 1 To ConstructionPhase_active.Nlayers
-            Eact(i) = Landside(ConstructionPhase_active.Layers(i).a).ElasticModulus
-            Kzact(i) = Landside(ConstructionPhase_active.Layers(i).a).ShearStiffnessZ
+            Eact(i) = Landside(ConstructionPhase_active.Layers(i).SoilTypeIndex).ElasticModulus
+            Kzact(i) = Landside(ConstructionPhase_active.Layers(i).SoilTypeIndex).ShearStiffnessZ
         Next
     End Sub
     Public Function AdjustPoissonRatioAxisym() As Double

@@ -615,17 +615,17 @@ Friend Module SlurryModule
             For i = BinaryResources.GetInt(1) To CASSIE.Nlayers()
                 FrictionOn = BinaryResources.GetDouble(9)
                 Nvar = BinaryResources.GetInt(1)
-                If LINES(CASSIE.Layers(i).a).UseInVariation Then
+                If LINES(CASSIE.Layers(i).SoilTypeIndex).UseInVariation Then
                     Nvar = BinaryResources.GetInt(0)
                 End If
-                Phi = LINES(CASSIE.Layers(i).a).FrictionAngle
-                If LINES(CASSIE.Layers(i).a).SoilType = BinaryResources.GetInt(0) Then
+                Phi = LINES(CASSIE.Layers(i).SoilTypeIndex).FrictionAngle
+                If LINES(CASSIE.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                     Select Case Bor.Stages(MYSB.MyStage).UndrainedAnalysis
                         Case 0
                         Case 1
                             Phi = BinaryResources.GetDouble(8)
                         Case 2
-                            If Not LINES(CASSIE.Layers(i).a).IsDrained Then
+                            If Not LINES(CASSIE.Layers(i).SoilTypeIndex).IsDrained Then
                                 Phi = BinaryResources.GetDouble(8)
                             End If
                     End Select
@@ -642,7 +642,7 @@ Friend Module SlurryModule
             SigmaV(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(8)
             SigmaVside(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(8)
             SigmaV(BinaryResources.GetInt(0)) = BinaryResources.GetDouble(8)
-            PhiRad(BinaryResources.GetInt(1)) = LINES(CASSIE.Layers(BinaryResources.GetInt(1)).a).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+            PhiRad(BinaryResources.GetInt(1)) = LINES(CASSIE.Layers(BinaryResources.GetInt(1)).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
 
             If WaterDepth < BinaryResources.GetDouble(8) Then
                 SigmaV(BinaryResources.GetInt(1)) = Math.Abs(GamaWater * WaterDepth)
@@ -650,7 +650,7 @@ Friend Module SlurryModule
 
             For i = BinaryResources.GetInt(1) To nslice
 
-                iWU = CASSIE.Layers(CurrentLayer).a
+                iWU = CASSIE.Layers(CurrentLayer).SoilTypeIndex
 
                 Try
                     If MYSB.EL(i) < CASSIE.Layers(CurrentLayer + BinaryResources.GetInt(0)).EL Then
@@ -786,13 +786,13 @@ Friend Module SlurryModule
                         CurrentLayer = CASSIE.Nlayers()
                     End If
 
-                    If LINES(CASSIE.Layers(CurrentLayer).a).UseInVariation Then
+                    If LINES(CASSIE.Layers(CurrentLayer).SoilTypeIndex).UseInVariation Then
                         Nvar2 = BinaryResources.GetInt(0)
                     Else
                         Nvar2 = BinaryResources.GetInt(1)
                     End If
 
-                    Phi = LINES(CASSIE.Layers(CurrentLayer).a).FrictionAngle + Nvar2 * MYSB.svf
+                    Phi = LINES(CASSIE.Layers(CurrentLayer).SoilTypeIndex).FrictionAngle + Nvar2 * MYSB.svf
                     If Phi > BinaryResources.GetDouble(8) Then
                         TanSum += (MYSB.EL(k - BinaryResources.GetInt(0)) - MYSB.EL(k)) * Math.Tan(Phi * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
                     End If
@@ -857,34 +857,34 @@ Friend Module SlurryModule
                             CurrentLayer = CASSIE.Nlayers()
                         End If
 
-                        If LINES(CASSIE.Layers(CurrentLayer).a).UseInVariation Then
+                        If LINES(CASSIE.Layers(CurrentLayer).SoilTypeIndex).UseInVariation Then
                             Nvar2 = BinaryResources.GetInt(0)
                         Else
                             Nvar2 = BinaryResources.GetInt(1)
                         End If
 
                         dH = MYSB.EL(j - BinaryResources.GetInt(0)) - MYSB.EL(j)
-                        Csl = LINES(CASSIE.Layers(CurrentLayer).a).Cohesion
-                        PhiSl = LINES(CASSIE.Layers(CurrentLayer).a).FrictionAngle
+                        Csl = LINES(CASSIE.Layers(CurrentLayer).SoilTypeIndex).Cohesion
+                        PhiSl = LINES(CASSIE.Layers(CurrentLayer).SoilTypeIndex).FrictionAngle
 
-                        If LINES(CASSIE.Layers(CurrentLayer).a).SoilType = BinaryResources.GetInt(0) Then
+                        If LINES(CASSIE.Layers(CurrentLayer).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                             Select Case Bor.Stages(MYSB.MyStage).UndrainedAnalysis
                                 Case 0
                                     PhiSl = BinaryResources.GetDouble(8)
                                 Case 1
                                     PhiSl = BinaryResources.GetDouble(8)
-                                    Csl = LINES(CASSIE.Layers(CurrentLayer).a).UndrainedShearStrength
+                                    Csl = LINES(CASSIE.Layers(CurrentLayer).SoilTypeIndex).UndrainedShearStrength
                                 Case 2
-                                    If Not LINES(CASSIE.Layers(CurrentLayer).a).IsDrained Then
+                                    If Not LINES(CASSIE.Layers(CurrentLayer).SoilTypeIndex).IsDrained Then
                                         PhiSl = BinaryResources.GetDouble(8)
-                                        Csl = LINES(CASSIE.Layers(CurrentLayer).a).UndrainedShearStrength
+                                        Csl = LINES(CASSIE.Layers(CurrentLayer).SoilTypeIndex).UndrainedShearStrength
                                     End If
                             End Select
                         End If
 
                         SideCohesion += Cfactor * Math.Max(BinaryResources.GetDouble(8), Csl + Nvar2 * MYSB.svc) * Bor.ProjectInfo.w * (Xbottom + Xtop) * dH / BinaryResources.GetDouble(11)
                         Phi = Math.Max(BinaryResources.GetDouble(8), PhiSl + Nvar2 * MYSB.svf)
-                        SideFriction += LINES(CASSIE.Layers(CurrentLayer).a).KoNormallyConsolidated * SigmaVeff(j) * (Xbottom + Xtop) * dH / BinaryResources.GetDouble(11) * Math.Tan(Phi * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
+                        SideFriction += LINES(CASSIE.Layers(CurrentLayer).SoilTypeIndex).KoNormallyConsolidated * SigmaVeff(j) * (Xbottom + Xtop) * dH / BinaryResources.GetDouble(11) * Math.Tan(Phi * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
 
                         If MYSB.EL(j) >= MYSB.EL(BinaryResources.GetInt(1)) - Lslice Then
                             If Not useCustomQ Then
@@ -903,9 +903,9 @@ Friend Module SlurryModule
                         FrictionOn = BinaryResources.GetDouble(9)
 
                         If Depth >= WaterDepth Then
-                            Gama = LINES(CASSIE.Layers(CurrentLayer).a).UnitWeightTotal
+                            Gama = LINES(CASSIE.Layers(CurrentLayer).SoilTypeIndex).UnitWeightTotal
                         Else
-                            Gama = LINES(CASSIE.Layers(CurrentLayer).a).UnitWeightDry
+                            Gama = LINES(CASSIE.Layers(CurrentLayer).SoilTypeIndex).UnitWeightDry
                         End If
 
                         Weight += Lslice * Math.Max(BinaryResources.GetDouble(16), Gama + Nvar2 * MYSB.svG) * Bor.ProjectInfo.v * (Xbottom + Xtop) * dH / BinaryResources.GetDouble(11)
@@ -1118,17 +1118,17 @@ Friend Module SlurryModule
             For i = BinaryResources.GetInt(1) To CASSIE.Nlayers()
                 FrictionOn = BinaryResources.GetDouble(9)
                 Nvar = BinaryResources.GetInt(1)
-                If project.Sleeves(CASSIE.Layers(i).a).UseInVariation Then
+                If project.Sleeves(CASSIE.Layers(i).SoilTypeIndex).UseInVariation Then
                     Nvar = BinaryResources.GetInt(0)
                 End If
-                Phi = project.Sleeves(CASSIE.Layers(i).a).FrictionAngle
-                If project.Sleeves(CASSIE.Layers(i).a).SoilType = BinaryResources.GetInt(0) Then
+                Phi = project.Sleeves(CASSIE.Layers(i).SoilTypeIndex).FrictionAngle
+                If project.Sleeves(CASSIE.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                     Select Case Bor.Stages(MYSB.MyStage).UndrainedAnalysis
                         Case 0
                         Case 1
                             Phi = BinaryResources.GetDouble(8)
                         Case 2
-                            If Not project.Sleeves(CASSIE.Layers(i).a).IsDrained Then
+                            If Not project.Sleeves(CASSIE.Layers(i).SoilTypeIndex).IsDrained Then
                                 Phi = BinaryResources.GetDouble(8)
                             End If
                     End Select
@@ -1145,7 +1145,7 @@ Friend Module SlurryModule
             SigmaV(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(8)
             SigmaVside(BinaryResources.GetInt(1)) = BinaryResources.GetDouble(8)
             SigmaV(BinaryResources.GetInt(0)) = BinaryResources.GetDouble(8)
-            PhiRad(BinaryResources.GetInt(1)) = project.Sleeves(CASSIE.Layers(BinaryResources.GetInt(1)).a).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+            PhiRad(BinaryResources.GetInt(1)) = project.Sleeves(CASSIE.Layers(BinaryResources.GetInt(1)).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
 
             If WaterDepth < BinaryResources.GetDouble(8) Then
                 SigmaV(BinaryResources.GetInt(1)) = Math.Abs(GamaWater * WaterDepth)
@@ -1153,7 +1153,7 @@ Friend Module SlurryModule
 
             For i = BinaryResources.GetInt(1) To nslice
 
-                iWU = CASSIE.Layers(CurrentLayer).a
+                iWU = CASSIE.Layers(CurrentLayer).SoilTypeIndex
 
                 Try
                     If MYSB.EL(i) < CASSIE.Layers(CurrentLayer + BinaryResources.GetInt(0)).EL Then
@@ -1292,13 +1292,13 @@ Friend Module SlurryModule
                         CurrentLayer = CASSIE.Nlayers()
                     End If
 
-                    If project.Sleeves(CASSIE.Layers(CurrentLayer).a).UseInVariation Then
+                    If project.Sleeves(CASSIE.Layers(CurrentLayer).SoilTypeIndex).UseInVariation Then
                         Nvar2 = BinaryResources.GetInt(0)
                     Else
                         Nvar2 = BinaryResources.GetInt(1)
                     End If
 
-                    Phi = project.Sleeves(CASSIE.Layers(CurrentLayer).a).FrictionAngle + Nvar2 * MYSB.svf
+                    Phi = project.Sleeves(CASSIE.Layers(CurrentLayer).SoilTypeIndex).FrictionAngle + Nvar2 * MYSB.svf
                     If Phi > BinaryResources.GetDouble(8) Then
                         TanSum += (MYSB.EL(k - BinaryResources.GetInt(0)) - MYSB.EL(k)) * Math.Tan(Phi * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90))
                     End If

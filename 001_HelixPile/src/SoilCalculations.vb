@@ -269,16 +269,16 @@ Module SoilCalculations
                         End If
 
                         If surchargeloadcategory > 0 Then
-                            If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).a Then ValidData = False
+                            If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).SoilTypeIndex Then ValidData = False
                         End If
 
 
                         If ValidData Then
                             Dim density As New SeriesTools.DataPoint
-                            Dim dens As Double = EstimateSoilGTfromSPT(soils(boring.Layers(soilLayerIndex1).a).SoilType, record.Points(SPTindex).SPT, density.MyXML, dspt, True, pinfo.UnitSystem, pinfo)
+                            Dim dens As Double = EstimateSoilGTfromSPT(soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType, record.Points(SPTindex).SPT, density.MyXML, dspt, True, pinfo.UnitSystem, pinfo)
 
                             If dens > BinaryResources.GetDouble(8) Then
-                                density.Category = boring.Layers(soilLayerIndex1).a
+                                density.Category = boring.Layers(soilLayerIndex1).SoilTypeIndex
                                 density.VAL = dens
                                 density.OffsetX = boring.X
                                 density.OffsetY = boring.Y
@@ -449,7 +449,7 @@ Module SoilCalculations
                     End If
 
                     If surchargeloadcategory > 0 Then
-                        If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).a Then ValidData = False
+                        If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).SoilTypeIndex Then ValidData = False
                     End If
 
 
@@ -459,10 +459,10 @@ Module SoilCalculations
                         Dim frcv1 As Double = BinaryResources.GetDouble(3)
                         Dim uz As Double = FlowBoundaryHelpers.Water_UatXYZ(0, ofboring, boring.X, SPTel, boring.Y, ofboring.ProjectInfo)
                         Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.g)
-                        Dim frcv As Double = EstimateFrictionAngleFromSPT(record.Points(SPTlooop).SPT, record.nEfficiency, record.Points(SPTlooop).Z, Soils(boring.Layers(soilLayerIndex1).a), svc, Eqautionnumber, UseETCForFHWA_OCR_Ka, ofboring.ProjectInfo, fr.MyXML, n1n60, sptCorrected, frcv1)
+                        Dim frcv As Double = EstimateFrictionAngleFromSPT(record.Points(SPTlooop).SPT, record.nEfficiency, record.Points(SPTlooop).Z, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex), svc, Eqautionnumber, UseETCForFHWA_OCR_Ka, ofboring.ProjectInfo, fr.MyXML, n1n60, sptCorrected, frcv1)
 
                         If frcv > BinaryResources.GetDouble(8) Then
-                            fr.Category = boring.Layers(soilLayerIndex1).a
+                            fr.Category = boring.Layers(soilLayerIndex1).SoilTypeIndex
                             fr.VAL = frcv
                             fr.OffsetX = boring.X
                             fr.OffsetY = boring.Y
@@ -524,7 +524,7 @@ Module SoilCalculations
                     Select Case Eqautionnumber
                         Case 1
                             Dim paRef As Double = BinaryResources.GetDouble(88)
-                            If Not pinfo.UnitSystem = BinaryResources.GetInt(3) Then paRef *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).S
+                            If Not pinfo.UnitSystem = BinaryResources.GetInt(3) Then paRef *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
                             ReturnVal = EarthPressure.EstimateFrictionFromSPT(SPTc, svc, pinfo, UseETCForFHWA_OCR_Ka, frmyxml)
                         Case 2
                             ReturnVal = EarthPressure.EstimateFrictionFromSPT_Ftc(SPTc1, svc, pinfo, UseETCForFHWA_OCR_Ka, frmyxml)
@@ -564,7 +564,7 @@ Module SoilCalculations
                             Dim EFFF As Double = BinaryResources.GetDouble(88)
                             Dim sigmaref As Double = BinaryResources.GetDouble(9)
                             If Not pinfo.UnitSystem = BinaryResources.GetInt(3) Then
-                                sigmaref = UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).S
+                                sigmaref = UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
                                 EFFF *= sigmaref
                             End If
                             ReturnVal = EarthPressure.EstimateFrictionFromSPT_Kullhawy_Mayne_1990(SPTc, UseETCForFHWA_OCR_Ka, svc, frmyxml, EFFF)
@@ -572,7 +572,7 @@ Module SoilCalculations
                             Dim EFFF As Double = BinaryResources.GetDouble(88)
                             Dim sigmaref As Double = BinaryResources.GetDouble(9)
                             If Not pinfo.UnitSystem = BinaryResources.GetInt(3) Then
-                                sigmaref = UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).S
+                                sigmaref = UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
                                 EFFF *= sigmaref
                             End If
                             Dim n60 As Double = EarthPressure.Soil_EST_N60_LiaoWhitman(SPTc1, svc, Eff, pinfo.UnitSystem, EFFF, frmyxml)
@@ -618,12 +618,12 @@ Module SoilCalculations
                         If Not LayerIndex = soilLayerIndex1 Then ValidData = False
                     End If
                     If surchargeloadcategory > 0 Then
-                        If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).a Then ValidData = False
+                        If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).SoilTypeIndex Then ValidData = False
                     End If
 
                     Dim ATerg As Double = theinfo(SPTlooop).GetValByType(BinaryResources.GetInt(18))
 
-                    If Not Soils(boring.Layers(soilLayerIndex1).a).SoilType = 1 Then ValidData = False
+                    If Not Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType = 1 Then ValidData = False
 
                     If ValidData And (ATerg > BinaryResources.GetDouble(8)) Then
 
@@ -637,7 +637,7 @@ Module SoilCalculations
 
                             End If
 
-                            fr.Category = boring.Layers(soilLayerIndex1).a
+                            fr.Category = boring.Layers(soilLayerIndex1).SoilTypeIndex
                             fr.VAL = frcv
                             fr.OffsetX = boring.X
                             fr.OffsetY = boring.Y
@@ -874,19 +874,19 @@ Module SoilCalculations
                         If Not LayerIndex = soilLayerIndex1 Then ValidData = False
                     End If
                     If surchargeloadcategory > 0 Then
-                        If Not surchargeloadcategory = Boring_ca.Layers(soilLayerIndex1).a Then ValidData = False
+                        If Not surchargeloadcategory = Boring_ca.Layers(soilLayerIndex1).SoilTypeIndex Then ValidData = False
                     End If
 
-                    If Not Soils(Boring_ca.Layers(soilLayerIndex1).a).SoilType = 1 Then ValidData = False
+                    If Not Soils(Boring_ca.Layers(soilLayerIndex1).SoilTypeIndex).SoilType = 1 Then ValidData = False
 
 
 
                     If ValidData Then
 
                         Dim suPoint As New SeriesTools.DataPoint
-                        Dim cuv As Double = EstimateSuSPT(Boring_pa.Points(SPTlooop).SPT, Boring_pa.nEfficiency, Boring_pa.Points(SPTlooop).Z, Soils(Boring_ca.Layers(soilLayerIndex1).a), EQnum, pinfo, suPoint.MyXML)
+                        Dim cuv As Double = EstimateSuSPT(Boring_pa.Points(SPTlooop).SPT, Boring_pa.nEfficiency, Boring_pa.Points(SPTlooop).Z, Soils(Boring_ca.Layers(soilLayerIndex1).SoilTypeIndex), EQnum, pinfo, suPoint.MyXML)
                         If cuv > BinaryResources.GetDouble(8) Then
-                            suPoint.Category = Boring_ca.Layers(soilLayerIndex1).a
+                            suPoint.Category = Boring_ca.Layers(soilLayerIndex1).SoilTypeIndex
                             suPoint.VAL = cuv
                             suPoint.OffsetX = Boring_ca.X
                             suPoint.OffsetY = Boring_ca.Y
@@ -947,10 +947,10 @@ Module SoilCalculations
                         If Not LayerIndex = soilLayerIndex1 Then ValidData = False
                     End If
                     If surchargeloadcategory > 0 Then
-                        If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).a Then ValidData = False
+                        If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).SoilTypeIndex Then ValidData = False
                     End If
 
-                    If Not Soils(boring.Layers(soilLayerIndex1).a).SoilType = 1 Then ValidData = False
+                    If Not Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType = 1 Then ValidData = False
 
                     Dim gamv As Double = ks.GetValByType(BinaryResources.GetInt(25))
 
@@ -960,9 +960,9 @@ Module SoilCalculations
                         Dim suPoint As New SeriesTools.DataPoint
                         Dim uz As Double = FlowBoundaryHelpers.Water_UatXYZ(0, ofboring, boring.X, WZ, SPTel, ofboring.ProjectInfo)
                         Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.g)
-                        Dim cuv As Double = EstimateSuFromOCR_PI(EQnum, svc, gamv, Soils(boring.Layers(soilLayerIndex1).a).KnownSoilType, pinfo, BinaryResources.GetDouble(3), suPoint.MyXML)
+                        Dim cuv As Double = EstimateSuFromOCR_PI(EQnum, svc, gamv, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).KnownSoilType, pinfo, BinaryResources.GetDouble(3), suPoint.MyXML)
                         If cuv > BinaryResources.GetDouble(8) Then
-                            suPoint.Category = boring.Layers(soilLayerIndex1).a
+                            suPoint.Category = boring.Layers(soilLayerIndex1).SoilTypeIndex
                             suPoint.VAL = cuv
                             suPoint.OffsetX = boring.X
                             suPoint.OffsetY = boring.Y
@@ -1006,10 +1006,10 @@ Module SoilCalculations
                         If Not LayerIndex = soilLayerIndex1 Then ValidData = False
                     End If
                     If surchargeloadcategory > 0 Then
-                        If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).a Then ValidData = False
+                        If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).SoilTypeIndex Then ValidData = False
                     End If
 
-                    If Not Soils(boring.Layers(soilLayerIndex1).a).SoilType = 1 Then ValidData = False
+                    If Not Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType = 1 Then ValidData = False
 
                     Dim ATerg As Double = ks.GetValByType(BinaryResources.GetInt(18))
 
@@ -1027,10 +1027,10 @@ Module SoilCalculations
                         Dim Uz As Double = FlowBoundaryHelpers.Water_UatXYZ(0, ofboring, boring.X, boring.Y, SPTel, ofboring.ProjectInfo)
                         Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, Uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.g)
 
-                        cuv = EstimateSuFromOCR_PI(EQnum, svc, ocr, Soils(boring.Layers(soilLayerIndex1).a).KnownSoilType, pinfo, ATerg, suPoint.MyXML)
+                        cuv = EstimateSuFromOCR_PI(EQnum, svc, ocr, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).KnownSoilType, pinfo, ATerg, suPoint.MyXML)
 
                         If cuv > BinaryResources.GetDouble(8) Then
-                            suPoint.Category = boring.Layers(soilLayerIndex1).a
+                            suPoint.Category = boring.Layers(soilLayerIndex1).SoilTypeIndex
                             suPoint.VAL = cuv
                             suPoint.OffsetX = boring.X
                             suPoint.OffsetY = boring.Y
@@ -1201,7 +1201,7 @@ Module SoilCalculations
                         If Not LayerIndex = soilLayerIndex1 Then ValidData = False
                     End If
                     If surchargeloadcategory > 0 Then
-                        If Not surchargeloadcategory = Boring_ca.Layers(soilLayerIndex1).a Then ValidData = False
+                        If Not surchargeloadcategory = Boring_ca.Layers(soilLayerIndex1).SoilTypeIndex Then ValidData = False
                     End If
 
                     If ValidData Then
@@ -1213,10 +1213,10 @@ Module SoilCalculations
                         Dim uz As Double = FlowBoundaryHelpers.Water_UatXYZ(0, ofboring, Boring_ca.X, WZ, Boring_ca.Y, ofboring.ProjectInfo)
                         Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, uz, Boring_ca, True, Soils, pinfo, ofboring.Walls(0).GroundWater.g)
 
-                        EU = EstimateESPT(Boring_pa.Points(SPTlooop).SPT, Boring_pa.nEfficiency, Boring_pa.Points(SPTlooop).Z, Soils(Boring_ca.Layers(soilLayerIndex1).a), EQnum, pinfo, ePoint.MyXML, svc, frcv)
+                        EU = EstimateESPT(Boring_pa.Points(SPTlooop).SPT, Boring_pa.nEfficiency, Boring_pa.Points(SPTlooop).Z, Soils(Boring_ca.Layers(soilLayerIndex1).SoilTypeIndex), EQnum, pinfo, ePoint.MyXML, svc, frcv)
 
                         If EU > BinaryResources.GetDouble(8) Then
-                            ePoint.Category = Boring_ca.Layers(soilLayerIndex1).a
+                            ePoint.Category = Boring_ca.Layers(soilLayerIndex1).SoilTypeIndex
                             ePoint.VAL = EU
                             ePoint.OffsetX = Boring_ca.X
                             ePoint.OffsetY = Boring_ca.Y
@@ -1401,7 +1401,7 @@ Module SoilCalculations
             myxml.Add_SimpleEqual(TextDecoder.Decode("", 60714), "", Math.Round(Forfinecoarse, BinaryResources.GetInt(2)), TextDecoder.Decode("", 57458))
 
             If Not pinfo.UnitSystem = BinaryResources.GetInt(3) Then
-                Eval *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).S
+                Eval *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
                 myxml.Add_SimpleEqual(TextDecoder.Decode("", 62372), "", Math.Round(Eval, BinaryResources.GetInt(2)), pinfo.Grade)
             End If
 
@@ -1415,7 +1415,7 @@ Module SoilCalculations
 
             myxml.Add_SimpleEqual(TextDecoder.Decode("", 63407), TextDecoder.Decode("", 61348), N, TextDecoder.Decode("", 63294))
             If Not pinfo.UnitSystem = BinaryResources.GetInt(3) Then
-                Val *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).S
+                Val *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
                 myxml.Add_SimpleEqual(TextDecoder.Decode("", 60681), "", Math.Round(Val, BinaryResources.GetInt(2)), pinfo.Grade)
             End If
 
@@ -1429,7 +1429,7 @@ Module SoilCalculations
 
             myxml.Add_SimpleEqual(TextDecoder.Decode("", 58562), "*1.94=", N, TextDecoder.Decode("", 63180))
             If Not pinfo.UnitSystem = BinaryResources.GetInt(3) Then
-                Eval *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).S
+                Eval *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
                 myxml.Add_SimpleEqual(TextDecoder.Decode("", 60030), "", Math.Round(Eval, BinaryResources.GetInt(2)), pinfo.Grade)
             End If
 
@@ -1449,7 +1449,7 @@ Module SoilCalculations
 
             myxml.Add_SimpleEqual(TextDecoder.Decode("", 59308), "*1.94=", N, TextDecoder.Decode("", 59000))
             If Not pinfo.UnitSystem = BinaryResources.GetInt(3) Then
-                Eval *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).S
+                Eval *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
                 myxml.Add_SimpleEqual(TextDecoder.Decode("", 61226), "", Math.Round(Eval, BinaryResources.GetInt(2)), pinfo.Grade)
             End If
 
@@ -1462,7 +1462,7 @@ Module SoilCalculations
             myxml.Add_TwoParameterAdd(TextDecoder.Decode("", 62159), "", TextDecoder.Decode("", 61349), "*4.88=", TextDecoder.Decode("", 59001), "", Math.Round(Eval, BinaryResources.GetInt(2)), TextDecoder.Decode("", 58160))
             myxml.Add_SimpleEqual(TextDecoder.Decode("", 59141), "*4.88=", N, TextDecoder.Decode("", 63248))
             If Not pinfo.UnitSystem = BinaryResources.GetInt(3) Then
-                Eval *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).S
+                Eval *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
                 myxml.Add_SimpleEqual(TextDecoder.Decode("", 60495), "", Math.Round(Eval, BinaryResources.GetInt(2)), pinfo.Grade)
             End If
 
@@ -1475,7 +1475,7 @@ Module SoilCalculations
 
             Dim Esoil As Double = N * BinaryResources.GetDouble(101) * BinaryResources.GetDouble(86)
             If Not UnitSystem = BinaryResources.GetInt(3) Then
-                Esoil *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(UnitSystem - 1).S
+                Esoil *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(UnitSystem - 1).SectionModulus
             End If
             Return Math.Round(Esoil, 1)
 
@@ -1486,7 +1486,7 @@ Module SoilCalculations
             myxml.Add_TwoParameterMultiply(TextDecoder.Decode("", 61662), "", TextDecoder.Decode("", 61140), "", TextDecoder.Decode("", 60628), TextDecoder.Decode("", 62668), Math.Round(esoil, BinaryResources.GetInt(2)), TextDecoder.Decode("", 63252))
             myxml.Add_SimpleEqual(TextDecoder.Decode("", 60628), TextDecoder.Decode("", 62668), Nav, TextDecoder.Decode("", 62813))
             If Not pinfo.UnitSystem = 1 Then
-                esoil *= UnitConversions.MaterialTable(0).S / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).S
+                esoil *= UnitConversions.MaterialTable(0).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
                 myxml.Add_SimpleEqual(TextDecoder.Decode("", 57600), "", Math.Round(esoil, BinaryResources.GetInt(2)), pinfo.Grade)
             End If
 
@@ -1497,7 +1497,7 @@ Module SoilCalculations
             myxml.Add_TwoParameterMultiply(TextDecoder.Decode("", 61259), "", TextDecoder.Decode("", 58433), "", TextDecoder.Decode("", 61631), TextDecoder.Decode("", 59734), Math.Round(esoil, BinaryResources.GetInt(2)), TextDecoder.Decode("", 58546))
             myxml.Add_SimpleEqual(TextDecoder.Decode("", 61631), TextDecoder.Decode("", 59734), Nav, TextDecoder.Decode("", 61544))
             If Not pinfo.UnitSystem = 1 Then
-                esoil *= UnitConversions.MaterialTable(0).S / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).S
+                esoil *= UnitConversions.MaterialTable(0).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
                 myxml.Add_SimpleEqual(TextDecoder.Decode("", 61695), "", Math.Round(esoil, BinaryResources.GetInt(2)), pinfo.Grade)
             End If
 
@@ -1508,7 +1508,7 @@ Module SoilCalculations
             myxml.Add_TwoParameterMultiply(TextDecoder.Decode("", 59100), "", TextDecoder.Decode("", 62286), "", TextDecoder.Decode("", 60381), TextDecoder.Decode("", 59573), Math.Round(esoil, BinaryResources.GetInt(2)), TextDecoder.Decode("", 58817))
             myxml.Add_SimpleEqual(TextDecoder.Decode("", 60381), TextDecoder.Decode("", 59573), Nav, TextDecoder.Decode("", 60155))
             If Not pinfo.UnitSystem = 1 Then
-                esoil *= UnitConversions.MaterialTable(0).S / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).S
+                esoil *= UnitConversions.MaterialTable(0).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
                 myxml.Add_SimpleEqual(TextDecoder.Decode("", 63084), "", Math.Round(esoil, BinaryResources.GetInt(2)), pinfo.Grade)
             End If
 
@@ -1519,7 +1519,7 @@ Module SoilCalculations
             myxml.Add_TwoParameterMultiply(TextDecoder.Decode("", 59924), "", "=", "", TextDecoder.Decode("", 62619), TextDecoder.Decode("", 61638), Math.Round(esoil, BinaryResources.GetInt(2)), TextDecoder.Decode("", 58546))
             myxml.Add_SimpleEqual(TextDecoder.Decode("", 62619), TextDecoder.Decode("", 61638), Nav, TextDecoder.Decode("", 61236))
             If Not pinfo.UnitSystem = 1 Then
-                esoil *= UnitConversions.MaterialTable(0).S / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).S
+                esoil *= UnitConversions.MaterialTable(0).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
                 myxml.Add_SimpleEqual(TextDecoder.Decode("", 58615), "", Math.Round(esoil, BinaryResources.GetInt(2)), pinfo.Grade)
             End If
 
@@ -1534,7 +1534,7 @@ Module SoilCalculations
 
 
             Dim kd As Double = svc
-            If myinfo.UnitSystem > 1 Then kd *= UnitConversions.MaterialTable(myinfo.UnitSystem).S / UnitConversions.MaterialTable(0).S
+            If myinfo.UnitSystem > 1 Then kd *= UnitConversions.MaterialTable(myinfo.UnitSystem).SectionModulus / UnitConversions.MaterialTable(0).SectionModulus
 
 
             Dim Cn As Double = BinaryResources.GetDouble(2919) * Math.Log10(BinaryResources.GetDouble(359) / kd)
@@ -1902,7 +1902,7 @@ Module SoilCalculations
                         End If
 
                         If surchargeloadcategory > 0 Then
-                            If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).a Then ValidData = False
+                            If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).SoilTypeIndex Then ValidData = False
                         End If
 
 
@@ -1917,13 +1917,13 @@ Module SoilCalculations
                                     Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZnow, uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.g)
                                     n60 = EarthPressure.Soil_EST_N60_LiaoWhitman(record.Points(SPTlooop).SPT, svc, record.nEfficiency, pinfo.UnitSystem, effRef, dPoint.MyXML)
 
-                                    gg = EST_RelativeDensity_DeepEX(pinfo.UnitSystem, n60, Soils(boring.Layers(soilLayerIndex1).a).SoilType, Soils(boring.Layers(soilLayerIndex1).a).SandCharacter)
+                                    gg = EST_RelativeDensity_DeepEX(pinfo.UnitSystem, n60, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SandCharacter)
 
                                     gg *= BinaryResources.GetDouble(88)
                                     dPoint.Mode = BinaryResources.GetInt(2258)
 
                                 Case BinaryResources.GetInt(3810)
-                                    If Soils(boring.Layers(soilLayerIndex1).a).SoilType = 0 Or (Soils(boring.Layers(soilLayerIndex1).a).SoilType = BinaryResources.GetInt(3)) = False Or Soils(boring.Layers(soilLayerIndex1).a).SoilType = BinaryResources.GetInt(2) Then
+                                    If Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType = 0 Or (Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType = BinaryResources.GetInt(3)) = False Or Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType = BinaryResources.GetInt(2) Then
                                         gg = EarthPressure.Soil_EST_DR_Sand_Nspt(record.Points(SPTlooop).SPT, dPoint.MyXML)
                                         dPoint.Mode = BinaryResources.GetInt(3810)
                                     End If
@@ -1932,7 +1932,7 @@ Module SoilCalculations
 
 
                             If gg > BinaryResources.GetDouble(8) Then
-                                dPoint.Category = boring.Layers(soilLayerIndex1).a
+                                dPoint.Category = boring.Layers(soilLayerIndex1).SoilTypeIndex
                                 dPoint.VAL = gg
                                 dPoint.OffsetX = boring.X
                                 dPoint.OffsetY = boring.Y
@@ -2058,7 +2058,7 @@ Module SoilCalculations
                     End If
 
                     If surchargeloadcategory > 0 Then
-                        If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).a Then ValidData = False
+                        If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).SoilTypeIndex Then ValidData = False
                     End If
 
                     If ValidData Then
@@ -2070,10 +2070,10 @@ Module SoilCalculations
                         Dim svc As Double = SurfaceCalculations.SVE_BASE_BORING(SPTel, WZ, uz, boring, True, Soils, pinfo, ofboring.Walls(0).GroundWater.g)
 
                         frcv1 = EarthPressure.Soil_EST_N60_LiaoWhitman(Boring_pa.Points(SPTlooop).SPT, svc, Boring_pa.nEfficiency, pinfo.UnitSystem, EFF, fr.MyXML)
-                        ocrv = Estimate_OCR_FrictionalSoils(frcv1, Soils(boring.Layers(soilLayerIndex1).a).SoilType, svc, fr.MyXML, pinfo, EQnum, Soils(boring.Layers(soilLayerIndex1).a).SandCharacter)
+                        ocrv = Estimate_OCR_FrictionalSoils(frcv1, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType, svc, fr.MyXML, pinfo, EQnum, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SandCharacter)
 
                         If ocrv > BinaryResources.GetDouble(8) Then
-                            fr.Category = boring.Layers(soilLayerIndex1).a
+                            fr.Category = boring.Layers(soilLayerIndex1).SoilTypeIndex
                             fr.VAL = ocrv
                             fr.OffsetX = boring.X
                             fr.OffsetY = boring.Y
@@ -2137,7 +2137,7 @@ Module SoilCalculations
 
             Dim SigmaRef As Double = BinaryResources.GetDouble(2934)
             If Not pinfo.UnitSystem = 1 Then
-                SigmaRef *= UnitConversions.MaterialTable(0).S / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).S
+                SigmaRef *= UnitConversions.MaterialTable(0).SectionModulus / UnitConversions.MaterialTable(pinfo.UnitSystem - 1).SectionModulus
             End If
 
             Dim Alpha As Double = BinaryResources.GetDouble(111)
@@ -2253,22 +2253,22 @@ Module SoilCalculations
                     End If
 
                     If surchargeloadcategory > 0 Then
-                        If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).a Then ValidData = False
+                        If Not surchargeloadcategory = boring.Layers(soilLayerIndex1).SoilTypeIndex Then ValidData = False
                     End If
 
 
                     If ValidData Then
 
                         Dim fr As New SeriesTools.DataPoint
-                        Dim qbtoop As Double = EstimatePLfromSPT(Boring_pa.Points(SPTlooop).SPT, pinfo.UnitSystem, Soils(boring.Layers(soilLayerIndex1).a).SoilType)
+                        Dim qbtoop As Double = EstimatePLfromSPT(Boring_pa.Points(SPTlooop).SPT, pinfo.UnitSystem, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType)
 
                         If qbtoop > BinaryResources.GetDouble(8) Then
-                            qbr = EstimateBondResistanceFromEQ(EQnum, Soils(boring.Layers(soilLayerIndex1).a).SoilType, Soils(boring.Layers(soilLayerIndex1).a).SandCharacter, qbtoop, pinfo)
+                            qbr = EstimateBondResistanceFromEQ(EQnum, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SoilType, Soils(boring.Layers(soilLayerIndex1).SoilTypeIndex).SandCharacter, qbtoop, pinfo)
 
                         End If
 
                         If qbr > BinaryResources.GetDouble(8) And qbtoop > BinaryResources.GetDouble(8) Then
-                            fr.Category = boring.Layers(soilLayerIndex1).a
+                            fr.Category = boring.Layers(soilLayerIndex1).SoilTypeIndex
                             fr.VAL = qbr
                             fr.OffsetX = boring.X
                             fr.OffsetY = boring.Y
@@ -2444,13 +2444,13 @@ Module SoilCalculations
                 ReturnVal = Math.Max(ReturnVal, BinaryResources.GetDouble(8))
 
                 If USYS > BinaryResources.GetInt(3) Then
-                    ReturnVal *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(USYS - 1).S
+                    ReturnVal *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(USYS - 1).SectionModulus
 
                     If USYS = BinaryResources.GetInt(16) Then
                         ReturnVal *= BinaryResources.GetDouble(426)
                     End If
                 ElseIf USYS = 1 Then
-                    ReturnVal *= UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(USYS - 1).S
+                    ReturnVal *= UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(USYS - 1).SectionModulus
                     ReturnVal *= BinaryResources.GetDouble(86)
                     ReturnVal *= BinaryResources.GetDouble(892)
                 End If
@@ -2492,7 +2492,7 @@ Module SoilCalculations
 
                 ReturnVal *= BinaryResources.GetDouble(86)
                 If USYS > BinaryResources.GetInt(3) Then
-                    ReturnVal *= UnitConversions.MaterialTable(1).PR / UnitConversions.MaterialTable(USYS - 1).PR
+                    ReturnVal *= UnitConversions.MaterialTable(1).PressureRatio / UnitConversions.MaterialTable(USYS - 1).PressureRatio
 
                 ElseIf USYS = 1 Then
                     ReturnVal *= BinaryResources.GetDouble(240)
@@ -2538,7 +2538,7 @@ Module SoilCalculations
 
                 ReturnVal *= BinaryResources.GetDouble(86)
                 If USYS > BinaryResources.GetInt(3) Then
-                    ReturnVal *= UnitConversions.MaterialTable(1).PR / UnitConversions.MaterialTable(USYS - 1).PR
+                    ReturnVal *= UnitConversions.MaterialTable(1).PressureRatio / UnitConversions.MaterialTable(USYS - 1).PressureRatio
                 ElseIf USYS = 1 Then
                     ReturnVal *= BinaryResources.GetDouble(240)
                     ReturnVal *= UnitConversions.MaterialTable(1).d / UnitConversions.MaterialTable(USYS - 1).d * BinaryResources.GetDouble(86)
@@ -2582,7 +2582,7 @@ Module SoilCalculations
 
                 ReturnVal *= BinaryResources.GetDouble(86)
                 If USYS > BinaryResources.GetInt(3) Then
-                    ReturnVal *= UnitConversions.MaterialTable(1).PR / UnitConversions.MaterialTable(USYS - 1).PR
+                    ReturnVal *= UnitConversions.MaterialTable(1).PressureRatio / UnitConversions.MaterialTable(USYS - 1).PressureRatio
                 ElseIf USYS = 1 Then
                     ReturnVal *= BinaryResources.GetDouble(240)
                     ReturnVal *= UnitConversions.MaterialTable(1).d / UnitConversions.MaterialTable(USYS - 1).d * BinaryResources.GetDouble(86)

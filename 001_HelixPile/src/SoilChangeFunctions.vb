@@ -32,7 +32,7 @@ Module SoilChangeFunctions
                         If Not A.Item(w).Soil_Index = SoilChange_Index Then Continue For
                     Else
                         If Not (A.Item(w).nLayer = Si And A.Item(w).nLayer <= Ot.Nlayers()) Then Continue For
-                        A.Item(w).Soil_Index = Ot.Layers(Si).SoilIndex
+                        A.Item(w).Soil_Index = Ot.Layers(Si).SoilTypeIndex
                     End If
 
 

@@ -138,7 +138,7 @@ Partial Public Class SoilData
                 Case BinaryResources.GetInt(3)
                     Pa = BinaryResources.GetDouble(323)
                 Case Is > BinaryResources.GetInt(3)
-                    Pa = BinaryResources.GetDouble(323) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - BinaryResources.GetInt(0)).S
+                    Pa = BinaryResources.GetDouble(323) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo().UnitSystem - BinaryResources.GetInt(0)).SectionModulus
                     Pa = Math.Round(Pa, BinaryResources.GetInt(2))
             End Select
             'Selected Layer ***********

@@ -249,12 +249,12 @@ Partial Public Class SoilData
                 naturalSoilLy = 1604
                 If GeneralInfo().UnitSystem >= 2 Then
                     naturalSoilLy = 1048
-                    naturalSoilLy = Math.Round((naturalSoilLy * MaterialTable(1).g) / MaterialTable(GeneralInfo().UnitSystem - 1).g, 1)
+                    naturalSoilLy = Math.Round((naturalSoilLy * MaterialTable(1).Gravity) / MaterialTable(GeneralInfo().UnitSystem - 1).Gravity, 1)
                 End If
             Else
                 If GeneralInfo().UnitSystem >= 2 Then
                     naturalSoilLy = 113
-                    naturalSoilLy = Math.Round((naturalSoilLy * MaterialTable(1).g) / MaterialTable(GeneralInfo().UnitSystem - 1).g, 1)
+                    naturalSoilLy = Math.Round((naturalSoilLy * MaterialTable(1).Gravity) / MaterialTable(GeneralInfo().UnitSystem - 1).Gravity, 1)
                 End If
             End If
             If soilLy > naturalSoilLy Then

@@ -271,7 +271,7 @@ skip:
         Dim bor = project.Borings(sec.BoringIndex)
         Dim s As New List(Of SoilLayer2)
         For I = 0 To bor.Layers.Count - 1
-            s.Add(project.Sleeves(bor.Layers(I).a))
+            s.Add(project.Sleeves(bor.Layers(I).SoilTypeIndex))
         Next
 
         Return s
@@ -284,7 +284,7 @@ skip:
         Dim bor = project.Borings(sec.BoringIndex)
 
         For I = 0 To bor.Layers.Count - 1
-            project.Sleeves(bor.Layers(I).a) = soils(I)
+            project.Sleeves(bor.Layers(I).SoilTypeIndex) = soils(I)
         Next
 
     End Sub

@@ -49,7 +49,7 @@ Module FhwaPileCapacity
         ''' <param name="a">UNDRAINED SHEAR STRENGTH Su</param>
         Function FHWA_adhesion_alpha(ByRef a As Double, ByRef b As EarthPressure.ProjectInfo2) As Double
             Dim UnitFactor_ As Double = BinaryResources.GetDouble(19)
-            If b.UnitSystem <> BinaryResources.GetInt(0) Then UnitFactor_ *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).S / UnitConversions.MaterialTable(b.UnitSystem - BinaryResources.GetInt(0)).S
+            If b.UnitSystem <> BinaryResources.GetInt(0) Then UnitFactor_ *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus / UnitConversions.MaterialTable(b.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
 
 
             Return FHWA_adhesion_alpha(a, UnitFactor_)
@@ -79,7 +79,7 @@ Module FhwaPileCapacity
         ''' <param name="d">engine unit</param>
         Public Function NcFactorByUnits(ByRef a As Double, ByRef b As Double, ByRef c As Double, ByRef d As EarthPressure.ProjectInfo2) As Double
             Dim UnitFactor_ As Double = BinaryResources.GetDouble(861)
-            If d.UnitSystem <> BinaryResources.GetInt(3) Then UnitFactor_ *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(d.UnitSystem - BinaryResources.GetInt(0)).S
+            If d.UnitSystem <> BinaryResources.GetInt(3) Then UnitFactor_ *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(d.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
 
 
             Return NcFactor(a, b, c, UnitFactor_)
@@ -171,7 +171,7 @@ Module FhwaPileCapacity
             End If
 
             If c.UnitSystem > BinaryResources.GetInt(3) Then
-                Bs_limit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).S / UnitConversions.MaterialTable(c.UnitSystem - BinaryResources.GetInt(0)).S
+                Bs_limit *= UnitConversions.MaterialTable(BinaryResources.GetInt(0)).SectionModulus / UnitConversions.MaterialTable(c.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
             End If
             Bss1 = FHWA_BsandsSilts_Alt(a, B1)
 
@@ -254,7 +254,7 @@ Module FhwaPileCapacity
             End If
 
             If b.UnitSystem > BinaryResources.GetInt(0) Then
-                Dim unitFactor_ As Double = UnitConversions.MaterialTable(BinaryResources.GetInt(1)).S / UnitConversions.MaterialTable(b.UnitSystem - BinaryResources.GetInt(0)).S
+                Dim unitFactor_ As Double = UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus / UnitConversions.MaterialTable(b.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
                 k2 *= unitFactor_
                 k3 *= unitFactor_
                 k1 *= unitFactor_
@@ -297,7 +297,7 @@ Module FhwaPileCapacity
             End If
 
             If b.UnitSystem > BinaryResources.GetInt(0) Then
-                Dim unitFactor_ As Double = UnitConversions.MaterialTable(BinaryResources.GetInt(1)).S / UnitConversions.MaterialTable(b.UnitSystem - BinaryResources.GetInt(0)).S
+                Dim unitFactor_ As Double = UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus / UnitConversions.MaterialTable(b.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
                 k2 *= unitFactor_
                 k3 *= unitFactor_
                 k1 *= unitFactor_

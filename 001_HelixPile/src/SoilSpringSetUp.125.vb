@@ -218,23 +218,23 @@ Partial Module SoilSpringSetup
                     Try
                         For z = 1 To solver.NodeCount
                             'For a single layer we just start cutting the layer to the soil springs
-                            solver.ActiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(Start_Ind).a
-                            solver.ActiveSpringsB(z).SoilIndex(i2) = boringLog.Layers(Start_Ind).a
-                            solver.PassiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(Start_Ind).a
-                            solver.PassiveSpringsB(z).SoilIndex(i2) = boringLog.Layers(Start_Ind).a
+                            solver.ActiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(Start_Ind).SoilTypeIndex
+                            solver.ActiveSpringsB(z).SoilIndex(i2) = boringLog.Layers(Start_Ind).SoilTypeIndex
+                            solver.PassiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(Start_Ind).SoilTypeIndex
+                            solver.PassiveSpringsB(z).SoilIndex(i2) = boringLog.Layers(Start_Ind).SoilTypeIndex
                             solver.ActiveSpringsA(z).LayerIds(i2) = 0
                             solver.ActiveSpringsB(z).LayerIds(i2) = 0
                             solver.PassiveSpringsA(z).LayerIds(i2) = 0
                             solver.PassiveSpringsB(z).LayerIds(i2) = 0
 
-                            solver.ActiveSpringsA(z).FrictionAngle(i2) = soilLayers(boringLog.Layers(Start_Ind).a).UnitWeightTotal / sp_LH
-                            solver.ActiveSpringsA(z).UnitWeight(i2) = soilLayers(boringLog.Layers(Start_Ind).a).UnitWeightDry / sp_LH
-                            solver.ActiveSpringsA(z).e50(i2) = soilLayers(boringLog.Layers(Start_Ind).a).e50 / 10
-                            solver.ActiveSpringsA(z).Stiffness(i2) = soilLayers(boringLog.Layers(Start_Ind).a).kReese / sp_LH * SP_Kh
+                            solver.ActiveSpringsA(z).FrictionAngle(i2) = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).UnitWeightTotal / sp_LH
+                            solver.ActiveSpringsA(z).UnitWeight(i2) = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).UnitWeightDry / sp_LH
+                            solver.ActiveSpringsA(z).e50(i2) = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).e50 / 10
+                            solver.ActiveSpringsA(z).Stiffness(i2) = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).kReese / sp_LH * SP_Kh
                             solver.ActiveSpringsA(z).OCR(1) = boringLog.Layers(Start_Ind).OCR
                             solver.ActiveSpringsA(z).Ko(i2) = boringLog.Layers(Start_Ind).Ko
 
-                            solver.ActiveSpringsB(z).SoilIndex(i2) = (boringLog.Layers(Start_Ind).a)
+                            solver.ActiveSpringsB(z).SoilIndex(i2) = (boringLog.Layers(Start_Ind).SoilTypeIndex)
                             solver.ActiveSpringsB(z).FrictionAngle(i2) = solver.ActiveSpringsA(z).FrictionAngle(i2)
                             solver.ActiveSpringsB(z).UnitWeight(i2) = solver.ActiveSpringsA(z).UnitWeight(i2)
                             solver.ActiveSpringsB(z).e50(i2) = solver.ActiveSpringsA(z).e50(i2)
@@ -243,7 +243,7 @@ Partial Module SoilSpringSetup
                             'same
                             solver.ActiveSpringsB(z).Ko(i2) = solver.ActiveSpringsA(z).Ko(i2)
 
-                            solver.PassiveSpringsB(z).SoilIndex(i2) = boringLog.Layers(Start_Ind).a
+                            solver.PassiveSpringsB(z).SoilIndex(i2) = boringLog.Layers(Start_Ind).SoilTypeIndex
                             solver.PassiveSpringsB(z).FrictionAngle = solver.ActiveSpringsA(z).FrictionAngle
                             solver.PassiveSpringsB(z).UnitWeight = solver.ActiveSpringsA(z).UnitWeight
                             solver.PassiveSpringsB(z).e50 = solver.ActiveSpringsA(z).e50
@@ -252,9 +252,9 @@ Partial Module SoilSpringSetup
 
                             solver.PassiveSpringsB(z).Ko = solver.ActiveSpringsA(z).Ko
 
-                            solver.PassiveSpringsA(z).Kx(i2) = soilLayers(boringLog.Layers(Start_Ind).a).ShearStiffnessZ
-                            solver.PassiveSpringsB(z).Kx(i2) = soilLayers(boringLog.Layers(Start_Ind).a).ShearStiffnessZ
-                            solver.PassiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(Start_Ind).a
+                            solver.PassiveSpringsA(z).Kx(i2) = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).ShearStiffnessZ
+                            solver.PassiveSpringsB(z).Kx(i2) = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).ShearStiffnessZ
+                            solver.PassiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(Start_Ind).SoilTypeIndex
                             solver.PassiveSpringsA(z).FrictionAngle(i2) = solver.ActiveSpringsA(z).FrictionAngle(i2)
                             solver.PassiveSpringsA(z).UnitWeight(i2) = solver.ActiveSpringsA(z).UnitWeight(i2)
                             solver.PassiveSpringsA(z).e50(i2) = solver.ActiveSpringsA(z).e50(i2)
@@ -263,15 +263,15 @@ Partial Module SoilSpringSetup
 
                             solver.PassiveSpringsA(z).Ko = solver.ActiveSpringsA(z).Ko
 
-                            solver.PressureAu(z) = soilLayers(boringLog.Layers(Start_Ind).a).PoissonRatio
-                            solver.PressureAv(z) = soilLayers(boringLog.Layers(Start_Ind).a).PoissonRatio
-                            solver.PassiveSpringsA(z).Depth = soilLayers(boringLog.Layers(Start_Ind).a).InterfaceFriction
-                            solver.PassiveSpringsB(z).Depth = soilLayers(boringLog.Layers(Start_Ind).a).InterfaceFriction
-                            solver.ActiveSpringsA(z).Depth = soilLayers(boringLog.Layers(Start_Ind).a).InterfaceFriction
-                            solver.ActiveSpringsB(z).Depth = soilLayers(boringLog.Layers(Start_Ind).a).InterfaceFriction
+                            solver.PressureAu(z) = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).PoissonRatio
+                            solver.PressureAv(z) = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).PoissonRatio
+                            solver.PassiveSpringsA(z).Depth = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).InterfaceFriction
+                            solver.PassiveSpringsB(z).Depth = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).InterfaceFriction
+                            solver.ActiveSpringsA(z).Depth = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).InterfaceFriction
+                            solver.ActiveSpringsB(z).Depth = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).InterfaceFriction
 
-                            solver.ActiveSpringsA(z).Kx(i2) = soilLayers(boringLog.Layers(Start_Ind).a).ShearStiffnessZ
-                            solver.ActiveSpringsB(z).Kx(i2) = soilLayers(boringLog.Layers(Start_Ind).a).ShearStiffnessZ
+                            solver.ActiveSpringsA(z).Kx(i2) = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).ShearStiffnessZ
+                            solver.ActiveSpringsB(z).Kx(i2) = soilLayers(boringLog.Layers(Start_Ind).SoilTypeIndex).ShearStiffnessZ
                         Next
 
                     Catch ex As Exception
@@ -294,31 +294,31 @@ Partial Module SoilSpringSetup
                         PL_Cur = Math.Min(PL_Cur, nly)
 
 
-                        If soilLayers(boringLog.Layers(PL_Cur).a).SoilType = 0 Then
-                            solver.ActiveSpringsB(z).IsDrained(i2) = soilLayers(boringLog.Layers(PL_Cur).a).IsUndrained
-                            solver.PassiveSpringsB(z).IsDrained(i2) = soilLayers(boringLog.Layers(PL_Cur).a).IsUndrained
+                        If soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).SoilType = 0 Then
+                            solver.ActiveSpringsB(z).IsDrained(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).IsUndrained
+                            solver.PassiveSpringsB(z).IsDrained(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).IsUndrained
 
                         End If
 
 
-                        solver.ActiveSpringsB(z).SoilIndex(i2) = (boringLog.Layers(PL_Cur).a)
-                        solver.PassiveSpringsB(z).SoilIndex(i2) = (boringLog.Layers(PL_Cur).a)
+                        solver.ActiveSpringsB(z).SoilIndex(i2) = (boringLog.Layers(PL_Cur).SoilTypeIndex)
+                        solver.PassiveSpringsB(z).SoilIndex(i2) = (boringLog.Layers(PL_Cur).SoilTypeIndex)
                         solver.ActiveSpringsB(z).LayerIds(i2) = PL_Cur
                         solver.PassiveSpringsB(z).LayerIds(i2) = PL_Cur
 
-                        solver.ActiveSpringsB(z).SoilIndex(i2) = boringLog.Layers(PL_Cur).a
+                        solver.ActiveSpringsB(z).SoilIndex(i2) = boringLog.Layers(PL_Cur).SoilTypeIndex
 
-                        solver.ActiveSpringsB(z).FrictionAngle(i2) = soilLayers(boringLog.Layers(PL_Cur).a).UnitWeightTotal / sp_LH
-                        solver.ActiveSpringsB(z).UnitWeight(i2) = soilLayers(boringLog.Layers(PL_Cur).a).UnitWeightDry / sp_LH
-                        solver.ActiveSpringsB(z).e50(i2) = soilLayers(boringLog.Layers(PL_Cur).a).e50 / 10
-                        solver.ActiveSpringsB(z).Stiffness(i2) = soilLayers(boringLog.Layers(PL_Cur).a).kReese / sp_LH * SP_Kh
+                        solver.ActiveSpringsB(z).FrictionAngle(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).UnitWeightTotal / sp_LH
+                        solver.ActiveSpringsB(z).UnitWeight(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).UnitWeightDry / sp_LH
+                        solver.ActiveSpringsB(z).e50(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).e50 / 10
+                        solver.ActiveSpringsB(z).Stiffness(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).kReese / sp_LH * SP_Kh
                         solver.ActiveSpringsB(z).OCR(1) = boringLog.Layers(PL_Cur).OCR
                         solver.ActiveSpringsB(z).Ko(i2) = boringLog.Layers(PL_Cur).Ko
-                        solver.ActiveSpringsB(z).Depth = soilLayers(boringLog.Layers(PL_Cur).a).InterfaceFriction
+                        solver.ActiveSpringsB(z).Depth = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).InterfaceFriction
 
-                        solver.ActiveSpringsB(z).Kx(i2) = soilLayers(boringLog.Layers(PL_Cur).a).ShearStiffnessZ
+                        solver.ActiveSpringsB(z).Kx(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).ShearStiffnessZ
 
-                        solver.PassiveSpringsB(z).SoilIndex(i2) = boringLog.Layers(PL_Cur).a
+                        solver.PassiveSpringsB(z).SoilIndex(i2) = boringLog.Layers(PL_Cur).SoilTypeIndex
                         solver.PassiveSpringsB(z).FrictionAngle(i2) = solver.ActiveSpringsB(z).FrictionAngle(i2)
                         solver.PassiveSpringsB(z).UnitWeight(i2) = solver.ActiveSpringsB(z).UnitWeight(i2)
                         solver.PassiveSpringsB(z).e50(i2) = solver.ActiveSpringsB(z).e50(i2)
@@ -327,9 +327,9 @@ Partial Module SoilSpringSetup
 
                         solver.PassiveSpringsB(z).Ko(i2) = boringLog.Layers(PL_Cur).Ko
 
-                        solver.PressureAv(z) = soilLayers(boringLog.Layers(PL_Cur).a).PoissonRatio
-                        solver.PassiveSpringsB(z).Depth = soilLayers(boringLog.Layers(PL_Cur).a).InterfaceFriction
-                        solver.PassiveSpringsB(z).Kx(i2) = soilLayers(boringLog.Layers(PL_Cur).a).ShearStiffnessZ
+                        solver.PressureAv(z) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).PoissonRatio
+                        solver.PassiveSpringsB(z).Depth = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).InterfaceFriction
+                        solver.PassiveSpringsB(z).Kx(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).ShearStiffnessZ
 
                     Next
 
@@ -346,40 +346,40 @@ Partial Module SoilSpringSetup
                         End If
                         PL_Cur = Math.Min(PL_Cur, nly)
 
-                        solver.ActiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(PL_Cur).a
-                        solver.PassiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(PL_Cur).a
+                        solver.ActiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(PL_Cur).SoilTypeIndex
+                        solver.PassiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(PL_Cur).SoilTypeIndex
                         solver.ActiveSpringsA(z).LayerIds(i2) = PL_Cur
                         solver.PassiveSpringsA(z).LayerIds(i2) = PL_Cur
-                        If soilLayers(boringLog.Layers(PL_Cur).a).SoilType <> 0 Then
+                        If soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).SoilType <> 0 Then
                             solver.ActiveSpringsA(z).IsDrained(i2) = True
                             solver.PassiveSpringsA(z).IsDrained(i2) = True
                         Else
-                            solver.ActiveSpringsA(z).IsDrained(i2) = soilLayers(boringLog.Layers(PL_Cur).a).IsUndrained
-                            solver.PassiveSpringsA(z).IsDrained(i2) = soilLayers(boringLog.Layers(PL_Cur).a).IsUndrained
+                            solver.ActiveSpringsA(z).IsDrained(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).IsUndrained
+                            solver.PassiveSpringsA(z).IsDrained(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).IsUndrained
                         End If
 
-                        solver.ActiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(PL_Cur).a
-                        solver.ActiveSpringsA(z).FrictionAngle(i2) = soilLayers(boringLog.Layers(PL_Cur).a).UnitWeightTotal / sp_LH 'prefer boulder  1000
-                        solver.ActiveSpringsA(z).UnitWeight(i2) = soilLayers(boringLog.Layers(PL_Cur).a).UnitWeightDry / sp_LH 'prefer boulder  1000
-                        solver.ActiveSpringsA(z).e50(i2) = soilLayers(boringLog.Layers(PL_Cur).a).e50 / 10
-                        solver.ActiveSpringsA(z).Stiffness(i2) = soilLayers(boringLog.Layers(PL_Cur).a).kReese / sp_LH * SP_Kh    'prefer boulder 5000
+                        solver.ActiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(PL_Cur).SoilTypeIndex
+                        solver.ActiveSpringsA(z).FrictionAngle(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).UnitWeightTotal / sp_LH 'prefer boulder  1000
+                        solver.ActiveSpringsA(z).UnitWeight(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).UnitWeightDry / sp_LH 'prefer boulder  1000
+                        solver.ActiveSpringsA(z).e50(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).e50 / 10
+                        solver.ActiveSpringsA(z).Stiffness(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).kReese / sp_LH * SP_Kh    'prefer boulder 5000
 
                         solver.ActiveSpringsA(z).OCR(1) = boringLog.Layers(PL_Cur).OCR
                         solver.ActiveSpringsA(z).Ko(i2) = boringLog.Layers(PL_Cur).Ko
-                        solver.ActiveSpringsA(z).Depth = soilLayers(boringLog.Layers(PL_Cur).a).InterfaceFriction
-                        solver.ActiveSpringsA(z).Kx(i2) = soilLayers(boringLog.Layers(PL_Cur).a).ShearStiffnessZ
+                        solver.ActiveSpringsA(z).Depth = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).InterfaceFriction
+                        solver.ActiveSpringsA(z).Kx(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).ShearStiffnessZ
 
-                        solver.PassiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(PL_Cur).a
+                        solver.PassiveSpringsA(z).SoilIndex(i2) = boringLog.Layers(PL_Cur).SoilTypeIndex
                         solver.PassiveSpringsA(z).FrictionAngle(i2) = solver.ActiveSpringsA(z).FrictionAngle(i2)
                         solver.PassiveSpringsA(z).UnitWeight(i2) = solver.ActiveSpringsA(z).UnitWeight(i2)
                         solver.PassiveSpringsA(z).e50(i2) = solver.ActiveSpringsA(z).e50(i2)
                         solver.PassiveSpringsA(z).Stiffness(i2) = solver.ActiveSpringsA(z).Stiffness(i2)
                         solver.PassiveSpringsA(z).OCR(1) = boringLog.Layers(PL_Cur).OCR
                         solver.PassiveSpringsA(z).Ko(i2) = boringLog.Layers(PL_Cur).Ko
-                        solver.PressureAu(z) = soilLayers(boringLog.Layers(PL_Cur).a).PoissonRatio
+                        solver.PressureAu(z) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).PoissonRatio
 
-                        solver.PassiveSpringsA(z).Depth = soilLayers(boringLog.Layers(PL_Cur).a).InterfaceFriction
-                        solver.PassiveSpringsA(z).Kx(i2) = soilLayers(boringLog.Layers(PL_Cur).a).ShearStiffnessZ
+                        solver.PassiveSpringsA(z).Depth = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).InterfaceFriction
+                        solver.PassiveSpringsA(z).Kx(i2) = soilLayers(boringLog.Layers(PL_Cur).SoilTypeIndex).ShearStiffnessZ
 
                     Next
 

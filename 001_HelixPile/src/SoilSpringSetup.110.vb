@@ -12,7 +12,7 @@ Partial Module SoilSpringSetup
             Dim RSti As Double = MSE_returnAverageRstiffnessGlobal(iYATEL, DEEPOBJ, SITE_AREA, cDEEPEXDLL, P, MainDir)
             Dim RSti_ref As Double = BinaryResources.GetDouble(473)
             If DEEPOBJ.ProjectInfo.UnitSystem > BinaryResources.GetInt(0) Then
-                RSti_ref *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).S / UnitConversions.MaterialTable(DEEPOBJ.ProjectInfo.UnitSystem - BinaryResources.GetInt(0)).S
+                RSti_ref *= UnitConversions.MaterialTable(BinaryResources.GetInt(1)).SectionModulus / UnitConversions.MaterialTable(DEEPOBJ.ProjectInfo.UnitSystem - BinaryResources.GetInt(0)).SectionModulus
             End If
             Dim MSE_PHIg_p As Double = BinaryResources.GetDouble(460) * (RSti / RSti_ref) ^ BinaryResources.GetDouble(474)
 

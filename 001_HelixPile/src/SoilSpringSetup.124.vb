@@ -39,13 +39,13 @@ Partial Module SoilSpringSetup
                         For node = BinaryResources.GetInt(1) To nodeCount Step BinaryResources.GetInt(0)
                             ' layerIndex never changes in this branch, so every node on both faces
                             ' gets the same layer.
-                            solver.PassiveSpringsA(node).SoilIndex(stage) = boring.Layers(layerIndex).a
-                            solver.PassiveSpringsB(node).SoilIndex(stage) = boring.Layers(layerIndex).a
+                            solver.PassiveSpringsA(node).SoilIndex(stage) = boring.Layers(layerIndex).SoilTypeIndex
+                            solver.PassiveSpringsB(node).SoilIndex(stage) = boring.Layers(layerIndex).SoilTypeIndex
                             solver.PassiveSpringsA(node).LayerIds(stage) = BinaryResources.GetInt(0)
                             solver.PassiveSpringsB(node).LayerIds(stage) = BinaryResources.GetInt(0)
-                            If soils(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) Then
-                                solver.PassiveSpringsA(node).IsDrained(stage) = soils(boring.Layers(layerIndex).a).IsUndrained
-                                solver.PassiveSpringsB(node).IsDrained(stage) = soils(boring.Layers(layerIndex).a).IsUndrained
+                            If soils(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
+                                solver.PassiveSpringsA(node).IsDrained(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).IsUndrained
+                                solver.PassiveSpringsB(node).IsDrained(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).IsUndrained
                             Else
                                 solver.PassiveSpringsA(node).IsDrained(stage) = BinaryResources.GetInt(1)
                                 solver.PassiveSpringsB(node).IsDrained(stage) = BinaryResources.GetInt(1)
@@ -58,32 +58,32 @@ Partial Module SoilSpringSetup
 
                             ' Unfactored cohesion. The two code branches keep this value, and the
                             ' later Select or Else divides it by cohesionFactor.
-                            cohesion = soils(boring.Layers(layerIndex).a).Cohesion / unitFactor
+                            cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).Cohesion / unitFactor
                             ' The stage's own code column and case are used only when the stage
                             ' enables SoilCode_Use. The codeSet case is used when multiple codes
                             ' are on without it. Otherwise phi and cohesion stay unfactored. The
                             ' factor divides tan(phi), not phi itself: a base angle with tangent
                             ' 0.6 and a factor of 1.2 gives atan(0.5).
-                            If stages(stage).SoilCode_Use And soils(boring.Layers(layerIndex).a).UseInVariation And If(stages(stage).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
+                            If stages(stage).SoilCode_Use And soils(boring.Layers(layerIndex).SoilTypeIndex).UseInVariation And If(stages(stage).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
                                 suFactor = SoilCodeDefaults.Columns(stages(stage).SoilCode_Index).Cases(stages(stage).SoilCode_Case).F_Su
                                 cohesionFactor = SoilCodeDefaults.Columns(stages(stage).SoilCode_Index).Cases(stages(stage).SoilCode_Case).F_C
                                 frictionFactor = SoilCodeDefaults.Columns(stages(stage).SoilCode_Index).Cases(stages(stage).SoilCode_Case).F_Fr
                                 ' The factored paths start from baseSoils while the unfactored
                                 ' path reads soils. Both lists must be indexed alike by the
                                 ' layer's a value.
-                                phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).a).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frictionFactor)
-                            ElseIf soils(boring.Layers(layerIndex).a).UseInVariation And stages(stage).UseMultipleCodes Then
+                                phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frictionFactor)
+                            ElseIf soils(boring.Layers(layerIndex).SoilTypeIndex).UseInVariation And stages(stage).UseMultipleCodes Then
                                 suFactor = codeSet.Cases(BinaryResources.GetInt(1)).F_Su
                                 cohesionFactor = codeSet.Cases(BinaryResources.GetInt(1)).F_C
                                 frictionFactor = codeSet.Cases(BinaryResources.GetInt(1)).F_Fr
-                                phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).a).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frictionFactor)
+                                phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frictionFactor)
                             Else
-                                phi = soils(boring.Layers(layerIndex).a).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
-                                cohesion = soils(boring.Layers(layerIndex).a).Cohesion / unitFactor
+                                phi = soils(boring.Layers(layerIndex).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+                                cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).Cohesion / unitFactor
                             End If
                             ' Only soils matching this SoilType get the undrained options. Every
                             ' other soil just has its cohesion divided by cohesionFactor.
-                            If soils(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) Then
+                            If soils(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                                 solver.PassiveSpringsA(node).SoilType(stage) = BinaryResources.GetInt(0)
                                 solver.PassiveSpringsB(node).SoilType(stage) = BinaryResources.GetInt(0)
                                 ' Mode 0 factors drained cohesion. Mode 1 makes every matching
@@ -99,19 +99,19 @@ Partial Module SoilSpringSetup
                                         ' exactly this phi value, so it must stay the same
                                         ' constant in every undrained case.
                                         phi = BinaryResources.GetDouble(8)
-                                        cohesion = soils(boring.Layers(layerIndex).a).UndrainedShearStrength / (unitFactor * suFactor)
+                                        cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (unitFactor * suFactor)
                                         ' undrainedBoth is never cleared inside the loop. Once it
                                         ' is set, every later node also gets the Su profile call.
                                         undrainedBoth = BinaryResources.GetInt(0)
                                     Case 2
-                                        If soils(boring.Layers(layerIndex).a).IsUndrained Then
-                                            cohesion = soils(boring.Layers(layerIndex).a).UndrainedShearStrength / (unitFactor * suFactor)
+                                        If soils(boring.Layers(layerIndex).SoilTypeIndex).IsUndrained Then
+                                            cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (unitFactor * suFactor)
                                             phi = BinaryResources.GetDouble(8)
                                             undrainedBoth = BinaryResources.GetInt(0)
                                         End If
                                     Case 3
-                                        phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).a).FRu * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / suFactor)
-                                        cohesion = soils(boring.Layers(layerIndex).a).UndrainedShearStrength / (suFactor * unitFactor)
+                                        phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).SoilTypeIndex).FRu * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / suFactor)
+                                        cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (suFactor * unitFactor)
                                     Case Else
                                 End Select
                             Else
@@ -119,26 +119,26 @@ Partial Module SoilSpringSetup
                             End If
                             ' Rock strength models run after code factoring and get this node's
                             ' ResultsRa for the stage, along with suFactor, phi and cohesion.
-                            If soils(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(16) Then
-                                If soils(boring.Layers(layerIndex).a).RockStrengthModel > BinaryResources.GetInt(1) Then
-                                    RockShearModels.ShearStrength.SetFrictionAndCohesion(soils(boring.Layers(layerIndex).a), solver.ResultsRa(node, stage), suFactor, phi, cohesion)
+                            If soils(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
+                                If soils(boring.Layers(layerIndex).SoilTypeIndex).RockStrengthModel > BinaryResources.GetInt(1) Then
+                                    RockShearModels.ShearStrength.SetFrictionAndCohesion(soils(boring.Layers(layerIndex).SoilTypeIndex), solver.ResultsRa(node, stage), suFactor, phi, cohesion)
                                 End If
                             End If
                             ' Both faces receive the same phi and cohesion here, before any Su
                             ' profile adjustment.
-                            solver.PassiveSpringsA(node).SoilIndex(stage) = boring.Layers(layerIndex).a
+                            solver.PassiveSpringsA(node).SoilIndex(stage) = boring.Layers(layerIndex).SoilTypeIndex
                             solver.PassiveSpringsB(node).VoidRatio(stage) = phi
                             solver.PassiveSpringsB(node).Cohesion(stage) = cohesion
                             solver.PassiveSpringsA(node).VoidRatio(stage) = phi
                             solver.PassiveSpringsA(node).Cohesion(stage) = cohesion
-                            solver.PassiveSpringsA(node).Bond(stage) = soils(boring.Layers(layerIndex).a).BondConcreteWalls
-                            solver.PassiveSpringsB(node).Bond(stage) = soils(boring.Layers(layerIndex).a).BondConcreteWalls
+                            solver.PassiveSpringsA(node).Bond(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).BondConcreteWalls
+                            solver.PassiveSpringsB(node).Bond(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).BondConcreteWalls
                             ' FrictionAngle and UnitWeight take UnitWeightTotal and UnitWeightDry
                             ' scaled by unitFactor. e50 and Stiffness use their own divisors.
-                            solver.PassiveSpringsA(node).FrictionAngle(stage) = soils(boring.Layers(layerIndex).a).UnitWeightTotal / unitFactor
-                            solver.PassiveSpringsA(node).UnitWeight(stage) = soils(boring.Layers(layerIndex).a).UnitWeightDry / unitFactor
-                            solver.PassiveSpringsA(node).e50(stage) = soils(boring.Layers(layerIndex).a).e50 / BinaryResources.GetDouble(88)
-                            solver.PassiveSpringsA(node).Stiffness(stage) = soils(boring.Layers(layerIndex).a).kReese / unitFactor * stiffnessFactor
+                            solver.PassiveSpringsA(node).FrictionAngle(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).UnitWeightTotal / unitFactor
+                            solver.PassiveSpringsA(node).UnitWeight(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).UnitWeightDry / unitFactor
+                            solver.PassiveSpringsA(node).e50(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                            solver.PassiveSpringsA(node).Stiffness(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).kReese / unitFactor * stiffnessFactor
                             solver.PassiveSpringsA(node).OCR(BinaryResources.GetInt(1)) = boring.Layers(layerIndex).OCR
                             solver.PassiveSpringsA(node).Ko(stage) = boring.Layers(layerIndex).Ko
 
@@ -148,10 +148,10 @@ Partial Module SoilSpringSetup
                             If useSuProfiles Then
                                 ' apply strength at elevation
                                 If undrainedBoth Then
-                                    UnitConversions.AdjustForSoilSpringSuProfiles(solver.PassiveSpringsA(node), soils(boring.Layers(layerIndex).a), boring.Layers(layerIndex).a, stage, boring, section, solver.RES.EL(node), profiles, suFactor)
+                                    UnitConversions.AdjustForSoilSpringSuProfiles(solver.PassiveSpringsA(node), soils(boring.Layers(layerIndex).SoilTypeIndex), boring.Layers(layerIndex).SoilTypeIndex, stage, boring, section, solver.RES.EL(node), profiles, suFactor)
                                 End If
                             End If
-                            solver.PassiveSpringsB(node).SoilIndex(stage) = boring.Layers(layerIndex).a
+                            solver.PassiveSpringsB(node).SoilIndex(stage) = boring.Layers(layerIndex).SoilTypeIndex
                             ' B copies these values from A, so A has to be fully set first.
                             solver.PassiveSpringsB(node).FrictionAngle(stage) = solver.PassiveSpringsA(node).FrictionAngle(stage)
                             solver.PassiveSpringsB(node).UnitWeight(stage) = solver.PassiveSpringsA(node).UnitWeight(stage)
@@ -159,15 +159,15 @@ Partial Module SoilSpringSetup
                             solver.PassiveSpringsB(node).Stiffness(stage) = solver.PassiveSpringsA(node).Stiffness(stage)
                             solver.PassiveSpringsB(node).OCR(BinaryResources.GetInt(1)) = boring.Layers(layerIndex).OCR
                             solver.PassiveSpringsB(node).Ko(stage) = solver.PassiveSpringsA(node).Ko(stage)
-                            solver.PassiveSpringsA(node).Kx(stage) = soils(boring.Layers(layerIndex).a).ShearStiffnessZ
-                            solver.PassiveSpringsB(node).Kx(stage) = soils(boring.Layers(layerIndex).a).ShearStiffnessZ
-                            solver.PassiveSpringsA(node).SoilIndex(stage) = boring.Layers(layerIndex).a
+                            solver.PassiveSpringsA(node).Kx(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).ShearStiffnessZ
+                            solver.PassiveSpringsB(node).Kx(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).ShearStiffnessZ
+                            solver.PassiveSpringsA(node).SoilIndex(stage) = boring.Layers(layerIndex).SoilTypeIndex
                             ' Both pressure arrays get the same PoissonRatio because both faces
                             ' share one layer here.
-                            solver.PressureAu(node) = soils(boring.Layers(layerIndex).a).PoissonRatio
-                            solver.PressureAv(node) = soils(boring.Layers(layerIndex).a).PoissonRatio
-                            solver.PassiveSpringsA(node).Depth = soils(boring.Layers(layerIndex).a).InterfaceFriction
-                            solver.PassiveSpringsB(node).Depth = soils(boring.Layers(layerIndex).a).InterfaceFriction
+                            solver.PressureAu(node) = soils(boring.Layers(layerIndex).SoilTypeIndex).PoissonRatio
+                            solver.PressureAv(node) = soils(boring.Layers(layerIndex).SoilTypeIndex).PoissonRatio
+                            solver.PassiveSpringsA(node).Depth = soils(boring.Layers(layerIndex).SoilTypeIndex).InterfaceFriction
+                            solver.PassiveSpringsB(node).Depth = soils(boring.Layers(layerIndex).SoilTypeIndex).InterfaceFriction
 
                         Next
                     Catch ex As Exception
@@ -198,8 +198,8 @@ Partial Module SoilSpringSetup
                         layerIndex = Math.Min(layerIndex, layerCount)
                         ' Unlike the front face, other soil types leave B's IsDrained unchanged
                         ' for this stage.
-                        If soils(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) Then solver.PassiveSpringsB(node).IsDrained(stage) = soils(boring.Layers(layerIndex).a).IsUndrained
-                        solver.PassiveSpringsB(node).SoilIndex(stage) = boring.Layers(layerIndex).a
+                        If soils(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then solver.PassiveSpringsB(node).IsDrained(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).IsUndrained
+                        solver.PassiveSpringsB(node).SoilIndex(stage) = boring.Layers(layerIndex).SoilTypeIndex
                         solver.PassiveSpringsB(node).LayerIds(stage) = layerIndex
                         ' Reset on every node so factors from the previous node's layer never
                         ' apply here.
@@ -207,28 +207,28 @@ Partial Module SoilSpringSetup
                         suFactor = BinaryResources.GetDouble(9)
                         frictionFactor = BinaryResources.GetDouble(9)
 
-                        cohesion = soils(boring.Layers(layerIndex).a).Cohesion / unitFactor
+                        cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).Cohesion / unitFactor
 
                         ' Same three-way choice as the single-layer branch: stage code case, then
                         ' codeSet case, then unfactored values.
-                        If stages(stage).SoilCode_Use And soils(boring.Layers(layerIndex).a).UseInVariation And If(stages(stage).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
+                        If stages(stage).SoilCode_Use And soils(boring.Layers(layerIndex).SoilTypeIndex).UseInVariation And If(stages(stage).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
                             suFactor = SoilCodeDefaults.Columns(stages(stage).SoilCode_Index).Cases(stages(stage).SoilCode_Case).F_Su
                             cohesionFactor = SoilCodeDefaults.Columns(stages(stage).SoilCode_Index).Cases(stages(stage).SoilCode_Case).F_C
                             frictionFactor = SoilCodeDefaults.Columns(stages(stage).SoilCode_Index).Cases(stages(stage).SoilCode_Case).F_Fr
-                            phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).a).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frictionFactor)
+                            phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frictionFactor)
 
-                        ElseIf soils(boring.Layers(layerIndex).a).UseInVariation And stages(stage).UseMultipleCodes Then
+                        ElseIf soils(boring.Layers(layerIndex).SoilTypeIndex).UseInVariation And stages(stage).UseMultipleCodes Then
                             suFactor = codeSet.Cases(BinaryResources.GetInt(1)).F_Su
                             cohesionFactor = codeSet.Cases(BinaryResources.GetInt(1)).F_C
                             frictionFactor = codeSet.Cases(BinaryResources.GetInt(1)).F_Fr
-                            phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).a).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frictionFactor)
+                            phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frictionFactor)
 
                         Else
-                            phi = soils(boring.Layers(layerIndex).a).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
-                            cohesion = soils(boring.Layers(layerIndex).a).Cohesion / unitFactor
+                            phi = soils(boring.Layers(layerIndex).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+                            cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).Cohesion / unitFactor
                         End If
 
-                        If soils(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) Then
+                        If soils(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                             solver.PassiveSpringsB(node).SoilType(stage) = BinaryResources.GetInt(0)
                             ' Same modes as above. undrainedBack is never cleared, so after the
                             ' first undrained node every deeper back-face node gets the Su profile
@@ -238,18 +238,18 @@ Partial Module SoilSpringSetup
                                     cohesion = cohesion / cohesionFactor
                                 Case 1
                                     phi = BinaryResources.GetDouble(8)
-                                    cohesion = soils(boring.Layers(layerIndex).a).UndrainedShearStrength / (suFactor * unitFactor)
+                                    cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (suFactor * unitFactor)
                                     undrainedBack = BinaryResources.GetInt(0)
 
                                 Case 2
-                                    If soils(boring.Layers(layerIndex).a).IsUndrained Then
-                                        cohesion = soils(boring.Layers(layerIndex).a).UndrainedShearStrength / (suFactor * unitFactor)
+                                    If soils(boring.Layers(layerIndex).SoilTypeIndex).IsUndrained Then
+                                        cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (suFactor * unitFactor)
                                         phi = BinaryResources.GetDouble(8)
                                         undrainedBack = BinaryResources.GetInt(0)
                                     End If
                                 Case 3
-                                    phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).a).FRu * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / suFactor)
-                                    cohesion = soils(boring.Layers(layerIndex).a).UndrainedShearStrength / (suFactor * unitFactor)
+                                    phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).SoilTypeIndex).FRu * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / suFactor)
+                                    cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (suFactor * unitFactor)
                                 Case Else
                             End Select
 
@@ -257,32 +257,32 @@ Partial Module SoilSpringSetup
                             cohesion = cohesion / cohesionFactor
                         End If
 
-                        If soils(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(16) Then
-                            If soils(boring.Layers(layerIndex).a).RockStrengthModel > BinaryResources.GetInt(1) Then
-                                RockShearModels.ShearStrength.SetFrictionAndCohesion(soils(boring.Layers(layerIndex).a), solver.ResultsRa(node, stage), suFactor, phi, cohesion)
+                        If soils(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
+                            If soils(boring.Layers(layerIndex).SoilTypeIndex).RockStrengthModel > BinaryResources.GetInt(1) Then
+                                RockShearModels.ShearStrength.SetFrictionAndCohesion(soils(boring.Layers(layerIndex).SoilTypeIndex), solver.ResultsRa(node, stage), suFactor, phi, cohesion)
                             End If
                         End If
                         ' Values are written only to PassiveSpringsB. The front face gets its own
                         ' pass below.
                         solver.PassiveSpringsB(node).VoidRatio(stage) = phi
                         solver.PassiveSpringsB(node).Cohesion(stage) = cohesion
-                        solver.PassiveSpringsB(node).Bond(stage) = soils(boring.Layers(layerIndex).a).BondConcreteWalls
-                        solver.PassiveSpringsB(node).SoilIndex(stage) = boring.Layers(layerIndex).a
-                        solver.PassiveSpringsB(node).FrictionAngle(stage) = soils(boring.Layers(layerIndex).a).UnitWeightTotal / unitFactor
-                        solver.PassiveSpringsB(node).UnitWeight(stage) = soils(boring.Layers(layerIndex).a).UnitWeightDry / unitFactor
-                        solver.PassiveSpringsB(node).e50(stage) = soils(boring.Layers(layerIndex).a).e50 / BinaryResources.GetDouble(88)
-                        solver.PassiveSpringsB(node).Stiffness(stage) = soils(boring.Layers(layerIndex).a).kReese / unitFactor * stiffnessFactor
+                        solver.PassiveSpringsB(node).Bond(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).BondConcreteWalls
+                        solver.PassiveSpringsB(node).SoilIndex(stage) = boring.Layers(layerIndex).SoilTypeIndex
+                        solver.PassiveSpringsB(node).FrictionAngle(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).UnitWeightTotal / unitFactor
+                        solver.PassiveSpringsB(node).UnitWeight(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).UnitWeightDry / unitFactor
+                        solver.PassiveSpringsB(node).e50(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                        solver.PassiveSpringsB(node).Stiffness(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).kReese / unitFactor * stiffnessFactor
                         solver.PassiveSpringsB(node).OCR(BinaryResources.GetInt(1)) = boring.Layers(layerIndex).OCR
                         solver.PassiveSpringsB(node).Ko(stage) = boring.Layers(layerIndex).Ko
-                        solver.PassiveSpringsB(node).Depth = soils(boring.Layers(layerIndex).a).InterfaceFriction
-                        solver.PassiveSpringsB(node).Kx(stage) = soils(boring.Layers(layerIndex).a).ShearStiffnessZ
+                        solver.PassiveSpringsB(node).Depth = soils(boring.Layers(layerIndex).SoilTypeIndex).InterfaceFriction
+                        solver.PassiveSpringsB(node).Kx(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).ShearStiffnessZ
                         ' The back face sets only PressureAv. PressureAu is set by the front-face
                         ' pass.
-                        solver.PressureAv(node) = soils(boring.Layers(layerIndex).a).PoissonRatio
+                        solver.PressureAv(node) = soils(boring.Layers(layerIndex).SoilTypeIndex).PoissonRatio
                         If useSuProfiles Then
                             ' apply strength at elevation
                             If undrainedBack Then
-                                UnitConversions.AdjustForSoilSpringSuProfiles(solver.PassiveSpringsB(node), soils(boring.Layers(layerIndex).a), boring.Layers(layerIndex).a, stage, boring, section, solver.RES.EL(node), profiles, suFactor)
+                                UnitConversions.AdjustForSoilSpringSuProfiles(solver.PassiveSpringsB(node), soils(boring.Layers(layerIndex).SoilTypeIndex), boring.Layers(layerIndex).SoilTypeIndex, stage, boring, section, solver.RES.EL(node), profiles, suFactor)
                             End If
                         End If
 
@@ -304,10 +304,10 @@ Partial Module SoilSpringSetup
                             End If
                         End If
                         layerIndex = Math.Min(layerIndex, layerCount)
-                        solver.PassiveSpringsA(node).SoilIndex(stage) = boring.Layers(layerIndex).a
+                        solver.PassiveSpringsA(node).SoilIndex(stage) = boring.Layers(layerIndex).SoilTypeIndex
                         solver.PassiveSpringsA(node).LayerIds(stage) = layerIndex
-                        If soils(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) Then
-                            solver.PassiveSpringsA(node).IsDrained(stage) = soils(boring.Layers(layerIndex).a).IsUndrained
+                        If soils(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
+                            solver.PassiveSpringsA(node).IsDrained(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).IsUndrained
                         Else
                             ' Non-matching soil types get this fixed IsDrained value on the front
                             ' face.
@@ -317,25 +317,25 @@ Partial Module SoilSpringSetup
                         suFactor = BinaryResources.GetDouble(9)
                         frictionFactor = BinaryResources.GetDouble(9)
 
-                        cohesion = soils(boring.Layers(layerIndex).a).Cohesion / unitFactor
-                        If stages(stage).SoilCode_Use And soils(boring.Layers(layerIndex).a).UseInVariation And If(stages(stage).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
+                        cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).Cohesion / unitFactor
+                        If stages(stage).SoilCode_Use And soils(boring.Layers(layerIndex).SoilTypeIndex).UseInVariation And If(stages(stage).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
                             suFactor = SoilCodeDefaults.Columns(stages(stage).SoilCode_Index).Cases(stages(stage).SoilCode_Case).F_Su
                             cohesionFactor = SoilCodeDefaults.Columns(stages(stage).SoilCode_Index).Cases(stages(stage).SoilCode_Case).F_C
                             frictionFactor = SoilCodeDefaults.Columns(stages(stage).SoilCode_Index).Cases(stages(stage).SoilCode_Case).F_Fr
-                            phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).a).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frictionFactor)
+                            phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frictionFactor)
 
-                        ElseIf soils(boring.Layers(layerIndex).a).UseInVariation And stages(stage).UseMultipleCodes Then
+                        ElseIf soils(boring.Layers(layerIndex).SoilTypeIndex).UseInVariation And stages(stage).UseMultipleCodes Then
                             suFactor = codeSet.Cases(BinaryResources.GetInt(1)).F_Su
                             cohesionFactor = codeSet.Cases(BinaryResources.GetInt(1)).F_C
                             frictionFactor = codeSet.Cases(BinaryResources.GetInt(1)).F_Fr
-                            phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).a).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frictionFactor)
+                            phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frictionFactor)
 
                         Else
-                            phi = soils(boring.Layers(layerIndex).a).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
-                            cohesion = soils(boring.Layers(layerIndex).a).Cohesion / unitFactor
+                            phi = soils(boring.Layers(layerIndex).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
+                            cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).Cohesion / unitFactor
                         End If
 
-                        If soils(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) Then
+                        If soils(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                             solver.PassiveSpringsA(node).SoilType(stage) = BinaryResources.GetInt(0)
                             ' undrainedFront has the same rule as undrainedBack: once set, it
                             ' stays set for every later node on this face.
@@ -344,46 +344,46 @@ Partial Module SoilSpringSetup
                                     cohesion = cohesion / cohesionFactor
                                 Case 1
                                     phi = BinaryResources.GetDouble(8)
-                                    cohesion = soils(boring.Layers(layerIndex).a).UndrainedShearStrength / (unitFactor * suFactor)
+                                    cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (unitFactor * suFactor)
                                     undrainedFront = BinaryResources.GetInt(0)
                                 Case 2
-                                    If soils(boring.Layers(layerIndex).a).IsUndrained Then
-                                        cohesion = soils(boring.Layers(layerIndex).a).UndrainedShearStrength / (unitFactor * suFactor)
+                                    If soils(boring.Layers(layerIndex).SoilTypeIndex).IsUndrained Then
+                                        cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (unitFactor * suFactor)
                                         phi = BinaryResources.GetDouble(8)
                                         undrainedFront = BinaryResources.GetInt(0)
                                     End If
                                 Case 3
-                                    phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).a).FRu * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / suFactor)
-                                    cohesion = soils(boring.Layers(layerIndex).a).UndrainedShearStrength / (suFactor * unitFactor)
+                                    phi = Math.Atan(Math.Tan(baseSoils(boring.Layers(layerIndex).SoilTypeIndex).FRu * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / suFactor)
+                                    cohesion = soils(boring.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength / (suFactor * unitFactor)
                                 Case Else
                             End Select
 
                         Else
                             cohesion = cohesion / cohesionFactor
                         End If
-                        If soils(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(16) Then
-                            If soils(boring.Layers(layerIndex).a).RockStrengthModel > BinaryResources.GetInt(1) Then
-                                RockShearModels.ShearStrength.SetFrictionAndCohesion(soils(boring.Layers(layerIndex).a), solver.ResultsRa(node, stage), suFactor, phi, cohesion)
+                        If soils(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
+                            If soils(boring.Layers(layerIndex).SoilTypeIndex).RockStrengthModel > BinaryResources.GetInt(1) Then
+                                RockShearModels.ShearStrength.SetFrictionAndCohesion(soils(boring.Layers(layerIndex).SoilTypeIndex), solver.ResultsRa(node, stage), suFactor, phi, cohesion)
                             End If
                         End If
                         solver.PassiveSpringsA(node).VoidRatio(stage) = phi
                         solver.PassiveSpringsA(node).Cohesion(stage) = cohesion
-                        solver.PassiveSpringsA(node).Bond(stage) = soils(boring.Layers(layerIndex).a).BondConcreteWalls
-                        solver.PassiveSpringsA(node).SoilIndex(stage) = boring.Layers(layerIndex).a
-                        solver.PassiveSpringsA(node).FrictionAngle(stage) = soils(boring.Layers(layerIndex).a).UnitWeightTotal / unitFactor
-                        solver.PassiveSpringsA(node).UnitWeight(stage) = soils(boring.Layers(layerIndex).a).UnitWeightDry / unitFactor
-                        solver.PassiveSpringsA(node).e50(stage) = soils(boring.Layers(layerIndex).a).e50 / BinaryResources.GetDouble(88)
-                        solver.PassiveSpringsA(node).Stiffness(stage) = soils(boring.Layers(layerIndex).a).kReese / unitFactor * stiffnessFactor
+                        solver.PassiveSpringsA(node).Bond(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).BondConcreteWalls
+                        solver.PassiveSpringsA(node).SoilIndex(stage) = boring.Layers(layerIndex).SoilTypeIndex
+                        solver.PassiveSpringsA(node).FrictionAngle(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).UnitWeightTotal / unitFactor
+                        solver.PassiveSpringsA(node).UnitWeight(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).UnitWeightDry / unitFactor
+                        solver.PassiveSpringsA(node).e50(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                        solver.PassiveSpringsA(node).Stiffness(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).kReese / unitFactor * stiffnessFactor
                         solver.PassiveSpringsA(node).OCR(BinaryResources.GetInt(1)) = boring.Layers(layerIndex).OCR
                         solver.PassiveSpringsA(node).Ko(stage) = boring.Layers(layerIndex).Ko
-                        solver.PassiveSpringsA(node).Depth = soils(boring.Layers(layerIndex).a).InterfaceFriction
-                        solver.PassiveSpringsA(node).Kx(stage) = soils(boring.Layers(layerIndex).a).ShearStiffnessZ
+                        solver.PassiveSpringsA(node).Depth = soils(boring.Layers(layerIndex).SoilTypeIndex).InterfaceFriction
+                        solver.PassiveSpringsA(node).Kx(stage) = soils(boring.Layers(layerIndex).SoilTypeIndex).ShearStiffnessZ
                         ' Only PressureAu is set here. PressureAv keeps the back-face value.
-                        solver.PressureAu(node) = soils(boring.Layers(layerIndex).a).PoissonRatio
+                        solver.PressureAu(node) = soils(boring.Layers(layerIndex).SoilTypeIndex).PoissonRatio
                         If useSuProfiles Then
                             ' apply strength at elevation
                             If undrainedFront Then
-                                UnitConversions.AdjustForSoilSpringSuProfiles(solver.PassiveSpringsA(node), soils(boring.Layers(layerIndex).a), boring.Layers(layerIndex).a, stage, boring, section, solver.RES.EL(node), profiles, suFactor)
+                                UnitConversions.AdjustForSoilSpringSuProfiles(solver.PassiveSpringsA(node), soils(boring.Layers(layerIndex).SoilTypeIndex), boring.Layers(layerIndex).SoilTypeIndex, stage, boring, section, solver.RES.EL(node), profiles, suFactor)
                             End If
                         End If
 

@@ -379,30 +379,30 @@ Partial Module SoilSpringSetup
 
                             For i = 0 To solver.NodeCount()
 
-                                .ActiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).a  'Set default index
+                                .ActiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex  'Set default index
 
-                                .ActiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).a  'Set default index
+                                .ActiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex  'Set default index
 
                                 ' d holds the layer position. With one layer every node gets 1.
                                 .ActiveSpringsA(i).d(stage) = 1
                                 .ActiveSpringsB(i).d(stage) = 1
 
                                 ' Friction angle is stored in radians.
-                                .ActiveSpringsB(i).e(stage) = GeometryHelpers.ToRadians(soilLayers(layerBoring.Layers(j).a).FrictionAngle) 'load elementary friction angle
+                                .ActiveSpringsB(i).e(stage) = GeometryHelpers.ToRadians(soilLayers(layerBoring.Layers(j).SoilTypeIndex).FrictionAngle) 'load elementary friction angle
 
-                                .ActiveSpringsB(i).c(stage) = soilLayers(layerBoring.Layers(j).a).Cohesion * ForceFactor
+                                .ActiveSpringsB(i).c(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).Cohesion * ForceFactor
 
-                                If Not soilLayers(layerBoring.Layers(j).a).SoilType = 1 Then
+                                If Not soilLayers(layerBoring.Layers(j).SoilTypeIndex).SoilType = 1 Then
                                     .ActiveSpringsA(i).nqq(stage) = False
                                     .ActiveSpringsB(i).nqq(stage) = False
                                 Else
-                                    .ActiveSpringsA(i).nqq(stage) = soilLayers(layerBoring.Layers(j).a).IsUndrained
-                                    .ActiveSpringsB(i).nqq(stage) = soilLayers(layerBoring.Layers(j).a).IsUndrained
+                                    .ActiveSpringsA(i).nqq(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).IsUndrained
+                                    .ActiveSpringsB(i).nqq(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).IsUndrained
                                 End If
-                                .ActiveSpringsA(i).f(stage) = soilLayers(layerBoring.Layers(j).a).UnitWeightTotal / ForceFactor 'Load first boring total specific weight
-                                .ActiveSpringsA(i).g(stage) = soilLayers(layerBoring.Layers(j).a).UnitWeightDry / ForceFactor 'Load first boring dry specific weight
-                                .ActiveSpringsA(i).e50(stage) = soilLayers(layerBoring.Layers(j).a).e50 / BinaryResources.GetDouble(88)
-                                .ActiveSpringsA(i).k(stage) = soilLayers(layerBoring.Layers(j).a).kReese / ForceFactor * LengthFactor ''kReese in N/cm3 ->t/m2 =N_41_125*t/cm3/(t/cm2)
+                                .ActiveSpringsA(i).f(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UnitWeightTotal / ForceFactor 'Load first boring total specific weight
+                                .ActiveSpringsA(i).g(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UnitWeightDry / ForceFactor 'Load first boring dry specific weight
+                                .ActiveSpringsA(i).e50(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                                .ActiveSpringsA(i).k(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).kReese / ForceFactor * LengthFactor ''kReese in N/cm3 ->t/m2 =N_41_125*t/cm3/(t/cm2)
 
                                 ' OCR is stored in slot 0 whatever the stage, so the last stage
                                 ' set up leaves its value there. Ko is kept per stage.
@@ -415,7 +415,7 @@ Partial Module SoilSpringSetup
                                 .ActiveSpringsA(i).c(stage) = .ActiveSpringsB(i).c(stage)
 
 
-                                .ActiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).a  'Set default index
+                                .ActiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex  'Set default index
                                 .ActiveSpringsB(i).f(stage) = .ActiveSpringsA(i).f(stage) 'Load first boring total specific weight
                                 .ActiveSpringsB(i).g(stage) = .ActiveSpringsA(i).g(stage) 'Load first boring dry specific weight
                                 .ActiveSpringsB(i).e50(stage) = .ActiveSpringsA(i).e50(stage)
@@ -425,39 +425,39 @@ Partial Module SoilSpringSetup
                                 .ActiveSpringsB(i).Ko = .ActiveSpringsA(i).Ko
                                 .ActiveSpringsB(i).e(stage) = .ActiveSpringsA(i).e(stage)
 
-                                .PressureAu(i) = soilLayers(layerBoring.Layers(j).a).PoissonRatio
-                                .PressureAv(i) = soilLayers(layerBoring.Layers(j).a).PoissonRatio
+                                .PressureAu(i) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).PoissonRatio
+                                .PressureAv(i) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).PoissonRatio
 
-                                .ActiveSpringsA(i).i = soilLayers(layerBoring.Layers(j).a).InterfaceFriction
-                                .ActiveSpringsB(i).i = soilLayers(layerBoring.Layers(j).a).InterfaceFriction
+                                .ActiveSpringsA(i).i = soilLayers(layerBoring.Layers(j).SoilTypeIndex).InterfaceFriction
+                                .ActiveSpringsB(i).i = soilLayers(layerBoring.Layers(j).SoilTypeIndex).InterfaceFriction
 
-                                .ActiveSpringsA(i).Kx(stage) = soilLayers(layerBoring.Layers(j).a).ShearStiffnessZ
-                                .ActiveSpringsB(i).Kx(stage) = soilLayers(layerBoring.Layers(j).a).ShearStiffnessZ
+                                .ActiveSpringsA(i).Kx(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).ShearStiffnessZ
+                                .ActiveSpringsB(i).Kx(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).ShearStiffnessZ
 
                                 ' For SoilType 1, UndrainedAnalysis 0 keeps the drained values.
                                 ' Mode 1 always swaps in the fixed friction angle and the
                                 ' undrained shear strength. Mode 2 swaps them only where nqq was
                                 ' set from IsUndrained.
-                                If soilLayers(layerBoring.Layers(j).a).SoilType = 1 Then
+                                If soilLayers(layerBoring.Layers(j).SoilTypeIndex).SoilType = 1 Then
                                     Select Case section.Stages(stage).UndrainedAnalysis
                                         Case 0
                                             'scarichi confinato
                                         Case 1
                                             'Holmberg
                                             .ActiveSpringsA(i).e(stage) = BinaryResources.GetDouble(8)
-                                            .ActiveSpringsA(i).c(stage) = soilLayers(layerBoring.Layers(j).a).UndrainedShearStrength * ForceFactor
+                                            .ActiveSpringsA(i).c(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UndrainedShearStrength * ForceFactor
                                         Case 2
                                             'Romo
                                             If .ActiveSpringsA(i).nqq(stage) = True Then
                                                 .ActiveSpringsA(i).e(stage) = BinaryResources.GetDouble(8)
-                                                .ActiveSpringsA(i).c(stage) = soilLayers(layerBoring.Layers(j).a).UndrainedShearStrength * ForceFactor
+                                                .ActiveSpringsA(i).c(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UndrainedShearStrength * ForceFactor
                                             Else
                                                 'continua come prima
                                             End If
                                     End Select
                                 End If
 
-                                If soilLayers(layerBoring.Layers(j).a).SoilType = 1 Then
+                                If soilLayers(layerBoring.Layers(j).SoilTypeIndex).SoilType = 1 Then
                                     Select Case section.Stages(stage).UndrainedAnalysis
                                         Case 0
                                             'scarichi confinato
@@ -465,13 +465,13 @@ Partial Module SoilSpringSetup
                                         Case 1
                                             'Holmberg
                                             .ActiveSpringsB(i).e(stage) = BinaryResources.GetDouble(8)
-                                            .ActiveSpringsB(i).c(stage) = soilLayers(layerBoring.Layers(j).a).UndrainedShearStrength * ForceFactor
+                                            .ActiveSpringsB(i).c(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UndrainedShearStrength * ForceFactor
 
                                         Case 2
                                             'Romo
                                             If .ActiveSpringsB(i).nqq(stage) = True Then
                                                 .ActiveSpringsB(i).e(stage) = BinaryResources.GetDouble(8)
-                                                .ActiveSpringsB(i).c(stage) = soilLayers(layerBoring.Layers(j).a).UndrainedShearStrength * ForceFactor
+                                                .ActiveSpringsB(i).c(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UndrainedShearStrength * ForceFactor
 
                                             Else
                                                 'continua come prima
@@ -506,27 +506,27 @@ Partial Module SoilSpringSetup
                             j = Math.Min(j, Nstrati)
 
                             'CASE 2-3
-                            If soilLayers(layerBoring.Layers(j).a).SoilType = 1 Then .ActiveSpringsB(i).nqq(stage) = soilLayers(layerBoring.Layers(j).a).IsUndrained
+                            If soilLayers(layerBoring.Layers(j).SoilTypeIndex).SoilType = 1 Then .ActiveSpringsB(i).nqq(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).IsUndrained
 
-                            .ActiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).a 'Set default index
+                            .ActiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex 'Set default index
                             .ActiveSpringsB(i).d(stage) = j
-                            .ActiveSpringsB(i).e(stage) = GeometryHelpers.ToRadians(soilLayers(layerBoring.Layers(j).a).FrictionAngle) 'load elementary friction angle
+                            .ActiveSpringsB(i).e(stage) = GeometryHelpers.ToRadians(soilLayers(layerBoring.Layers(j).SoilTypeIndex).FrictionAngle) 'load elementary friction angle
 
-                            .ActiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).a 'Set default index
-                            .ActiveSpringsB(i).f(stage) = soilLayers(layerBoring.Layers(j).a).UnitWeightTotal / ForceFactor 'Load first boring total specific weight
-                            .ActiveSpringsB(i).g(stage) = soilLayers(layerBoring.Layers(j).a).UnitWeightDry / ForceFactor 'Load first boring dry specific weight
-                            .ActiveSpringsB(i).e50(stage) = soilLayers(layerBoring.Layers(j).a).e50 / BinaryResources.GetDouble(88)
-                            .ActiveSpringsB(i).k(stage) = soilLayers(layerBoring.Layers(j).a).kReese / ForceFactor * LengthFactor ''kReese in N/cm3 ->t/m2 =N_41_125*t/cm3/(t/cm2)
+                            .ActiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex 'Set default index
+                            .ActiveSpringsB(i).f(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UnitWeightTotal / ForceFactor 'Load first boring total specific weight
+                            .ActiveSpringsB(i).g(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UnitWeightDry / ForceFactor 'Load first boring dry specific weight
+                            .ActiveSpringsB(i).e50(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                            .ActiveSpringsB(i).k(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).kReese / ForceFactor * LengthFactor ''kReese in N/cm3 ->t/m2 =N_41_125*t/cm3/(t/cm2)
 
                             .ActiveSpringsB(i).OCR(0) = layerBoring.Layers(j).OCR
                             .ActiveSpringsB(i).Ko(stage) = layerBoring.Layers(j).Ko
 
-                            .ActiveSpringsB(i).i = soilLayers(layerBoring.Layers(j).a).InterfaceFriction
+                            .ActiveSpringsB(i).i = soilLayers(layerBoring.Layers(j).SoilTypeIndex).InterfaceFriction
 
-                            .ActiveSpringsB(i).Kx(stage) = soilLayers(layerBoring.Layers(j).a).ShearStiffnessZ
+                            .ActiveSpringsB(i).Kx(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).ShearStiffnessZ
 
 
-                            .PressureAv(i) = soilLayers(layerBoring.Layers(j).a).PoissonRatio
+                            .PressureAv(i) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).PoissonRatio
 
                         Next
 
@@ -552,32 +552,32 @@ Partial Module SoilSpringSetup
                             End If
                             j = Math.Min(j, Nstrati)
 
-                            .ActiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).a 'Set default index
+                            .ActiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex 'Set default index
                             .ActiveSpringsA(i).d(stage) = j
 
-                            .ActiveSpringsA(i).e(stage) = GeometryHelpers.ToRadians(soilLayers(layerBoring.Layers(j).a).FrictionAngle) 'load elementary friction angle
+                            .ActiveSpringsA(i).e(stage) = GeometryHelpers.ToRadians(soilLayers(layerBoring.Layers(j).SoilTypeIndex).FrictionAngle) 'load elementary friction angle
 
 
-                            If Not soilLayers(layerBoring.Layers(j).a).SoilType = 1 Then
+                            If Not soilLayers(layerBoring.Layers(j).SoilTypeIndex).SoilType = 1 Then
                                 .ActiveSpringsA(i).nqq(stage) = False
                             Else
-                                .ActiveSpringsA(i).nqq(stage) = soilLayers(layerBoring.Layers(j).a).IsUndrained
+                                .ActiveSpringsA(i).nqq(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).IsUndrained
                             End If
 
 
-                            .ActiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).a 'Set default index
+                            .ActiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex 'Set default index
 
-                            .ActiveSpringsA(i).f(stage) = soilLayers(layerBoring.Layers(j).a).UnitWeightTotal / ForceFactor 'Load first boring total specific weight
-                            .ActiveSpringsA(i).g(stage) = soilLayers(layerBoring.Layers(j).a).UnitWeightDry / ForceFactor 'Load first boring dry specific weight
-                            .ActiveSpringsA(i).e50(stage) = soilLayers(layerBoring.Layers(j).a).e50 / BinaryResources.GetDouble(88)
-                            .ActiveSpringsA(i).k(stage) = soilLayers(layerBoring.Layers(j).a).kReese / ForceFactor * LengthFactor ''kReese in N/cm3 ->t/m2 =N_41_125*t/cm3/(t/cm2)
+                            .ActiveSpringsA(i).f(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UnitWeightTotal / ForceFactor 'Load first boring total specific weight
+                            .ActiveSpringsA(i).g(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UnitWeightDry / ForceFactor 'Load first boring dry specific weight
+                            .ActiveSpringsA(i).e50(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                            .ActiveSpringsA(i).k(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).kReese / ForceFactor * LengthFactor ''kReese in N/cm3 ->t/m2 =N_41_125*t/cm3/(t/cm2)
 
                             .ActiveSpringsA(i).OCR(0) = layerBoring.Layers(j).OCR
                             .ActiveSpringsA(i).Ko(stage) = layerBoring.Layers(j).Ko
 
-                            .ActiveSpringsA(i).i = soilLayers(layerBoring.Layers(j).a).InterfaceFriction
+                            .ActiveSpringsA(i).i = soilLayers(layerBoring.Layers(j).SoilTypeIndex).InterfaceFriction
 
-                            .ActiveSpringsA(i).Kx(stage) = soilLayers(layerBoring.Layers(j).a).ShearStiffnessZ
+                            .ActiveSpringsA(i).Kx(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).ShearStiffnessZ
 
                         Next
 
@@ -607,28 +607,28 @@ Partial Module SoilSpringSetup
                         Try
                             For i = 0 To solver.NodeCount()
 
-                                .PassiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).a  'Set default index
-                                .PassiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).a  'Set default index
+                                .PassiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex  'Set default index
+                                .PassiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex  'Set default index
 
                                 .PassiveSpringsA(i).d(stage) = 1
                                 .PassiveSpringsB(i).d(stage) = 1
 
-                                If Not soilLayers(layerBoring.Layers(j).a).SoilType = 1 Then
+                                If Not soilLayers(layerBoring.Layers(j).SoilTypeIndex).SoilType = 1 Then
                                     .PassiveSpringsA(i).nqq(stage) = False
                                     .PassiveSpringsB(i).nqq(stage) = False
                                 Else
-                                    .PassiveSpringsA(i).nqq(stage) = soilLayers(layerBoring.Layers(j).a).IsUndrained
-                                    .PassiveSpringsB(i).nqq(stage) = soilLayers(layerBoring.Layers(j).a).IsUndrained
+                                    .PassiveSpringsA(i).nqq(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).IsUndrained
+                                    .PassiveSpringsB(i).nqq(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).IsUndrained
                                 End If
-                                .PassiveSpringsA(i).f(stage) = soilLayers(layerBoring.Layers(j).a).UnitWeightTotal / ForceFactor 'Load first boring total specific weight
-                                .PassiveSpringsA(i).g(stage) = soilLayers(layerBoring.Layers(j).a).UnitWeightDry / ForceFactor 'Load first boring dry specific weight
-                                .PassiveSpringsA(i).e50(stage) = soilLayers(layerBoring.Layers(j).a).e50 / BinaryResources.GetDouble(88)
-                                .PassiveSpringsA(i).k(stage) = soilLayers(layerBoring.Layers(j).a).kReese / ForceFactor * LengthFactor ''kReese in N/cm3 ->t/m2 =N_41_125*t/cm3/(t/cm2)
+                                .PassiveSpringsA(i).f(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UnitWeightTotal / ForceFactor 'Load first boring total specific weight
+                                .PassiveSpringsA(i).g(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UnitWeightDry / ForceFactor 'Load first boring dry specific weight
+                                .PassiveSpringsA(i).e50(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                                .PassiveSpringsA(i).k(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).kReese / ForceFactor * LengthFactor ''kReese in N/cm3 ->t/m2 =N_41_125*t/cm3/(t/cm2)
 
                                 .PassiveSpringsA(i).OCR(0) = layerBoring.Layers(j).OCR
                                 .PassiveSpringsA(i).Ko(stage) = layerBoring.Layers(j).Ko
 
-                                .PassiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).a  'Set default index
+                                .PassiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex  'Set default index
 
                                 .PassiveSpringsB(i).f(stage) = .PassiveSpringsA(i).f(stage) 'Load first boring total specific weight
                                 .PassiveSpringsB(i).g(stage) = .PassiveSpringsA(i).g(stage) 'Load first boring dry specific weight
@@ -639,16 +639,16 @@ Partial Module SoilSpringSetup
                                 .PassiveSpringsB(i).Ko(stage) = .PassiveSpringsA(i).Ko(stage)
 
 
-                                .PassiveSpringsA(i).Kx(stage) = soilLayers(layerBoring.Layers(j).a).ShearStiffnessZ
-                                .PassiveSpringsB(i).Kx(stage) = soilLayers(layerBoring.Layers(j).a).ShearStiffnessZ
+                                .PassiveSpringsA(i).Kx(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).ShearStiffnessZ
+                                .PassiveSpringsB(i).Kx(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).ShearStiffnessZ
 
-                                .PassiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).a 'Set default index
+                                .PassiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex 'Set default index
 
-                                .PressureAu(i) = soilLayers(layerBoring.Layers(j).a).PoissonRatio
-                                .PressureAv(i) = soilLayers(layerBoring.Layers(j).a).PoissonRatio
+                                .PressureAu(i) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).PoissonRatio
+                                .PressureAv(i) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).PoissonRatio
 
-                                .PassiveSpringsA(i).i = soilLayers(layerBoring.Layers(j).a).InterfaceFriction
-                                .PassiveSpringsB(i).i = soilLayers(layerBoring.Layers(j).a).InterfaceFriction
+                                .PassiveSpringsA(i).i = soilLayers(layerBoring.Layers(j).SoilTypeIndex).InterfaceFriction
+                                .PassiveSpringsB(i).i = soilLayers(layerBoring.Layers(j).SoilTypeIndex).InterfaceFriction
                             Next
                         Catch ex As Exception
                             MsgBox(ex.ToString, MsgBoxStyle.OkOnly, ReportModule.SelectConfigTextByIndex(BinaryResources.GetInt(904)))
@@ -665,26 +665,26 @@ Partial Module SoilSpringSetup
                             End If
                             j = Math.Min(j, Nstrati)
 
-                            If soilLayers(layerBoring.Layers(j).a).SoilType = 1 Then .PassiveSpringsB(i).nqq(stage) = soilLayers(layerBoring.Layers(j).a).IsUndrained
-                            .PassiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).a  'Set default index
+                            If soilLayers(layerBoring.Layers(j).SoilTypeIndex).SoilType = 1 Then .PassiveSpringsB(i).nqq(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).IsUndrained
+                            .PassiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex  'Set default index
                             .PassiveSpringsB(i).d(stage) = j
-                            .PassiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).a  'Set default index
+                            .PassiveSpringsB(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex  'Set default index
 
-                            .PassiveSpringsB(i).f(stage) = soilLayers(layerBoring.Layers(j).a).UnitWeightTotal / ForceFactor 'Load first boring total specific weight
-                            .PassiveSpringsB(i).g(stage) = soilLayers(layerBoring.Layers(j).a).UnitWeightDry / ForceFactor 'Load first boring dry specific weight
-                            .PassiveSpringsB(i).e50(stage) = soilLayers(layerBoring.Layers(j).a).e50 / BinaryResources.GetDouble(88)
-                            .PassiveSpringsB(i).k(stage) = soilLayers(layerBoring.Layers(j).a).kReese / ForceFactor * LengthFactor ''kReese in N/cm3 ->t/m2 =N_41_125*t/cm3/(t/cm2)
+                            .PassiveSpringsB(i).f(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UnitWeightTotal / ForceFactor 'Load first boring total specific weight
+                            .PassiveSpringsB(i).g(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UnitWeightDry / ForceFactor 'Load first boring dry specific weight
+                            .PassiveSpringsB(i).e50(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                            .PassiveSpringsB(i).k(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).kReese / ForceFactor * LengthFactor ''kReese in N/cm3 ->t/m2 =N_41_125*t/cm3/(t/cm2)
 
                             .PassiveSpringsB(i).OCR(0) = layerBoring.Layers(j).OCR
                             .PassiveSpringsB(i).Ko(stage) = layerBoring.Layers(j).Ko
 
-                            .PassiveSpringsB(i).i = soilLayers(layerBoring.Layers(j).a).InterfaceFriction
+                            .PassiveSpringsB(i).i = soilLayers(layerBoring.Layers(j).SoilTypeIndex).InterfaceFriction
 
-                            .PassiveSpringsB(i).Kx(stage) = soilLayers(layerBoring.Layers(j).a).ShearStiffnessZ
+                            .PassiveSpringsB(i).Kx(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).ShearStiffnessZ
                             ' PressureAv follows the B layer and PressureAu, set in the A pass,
                             ' follows the A layer. At a node on a boundary the two can come from
                             ' different layers.
-                            .PressureAv(i) = soilLayers(layerBoring.Layers(j).a).PoissonRatio
+                            .PressureAv(i) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).PoissonRatio
 
                         Next
                         j = 1
@@ -701,30 +701,30 @@ Partial Module SoilSpringSetup
                             End If
                             j = Math.Min(j, Nstrati)
 
-                            .PassiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).a 'Set default index
+                            .PassiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex 'Set default index
                             .PassiveSpringsA(i).d(stage) = j
 
-                            If Not soilLayers(layerBoring.Layers(j).a).SoilType = 1 Then
+                            If Not soilLayers(layerBoring.Layers(j).SoilTypeIndex).SoilType = 1 Then
                                 .PassiveSpringsA(i).nqq(stage) = False
                             Else
-                                .PassiveSpringsA(i).nqq(stage) = soilLayers(layerBoring.Layers(j).a).IsUndrained
+                                .PassiveSpringsA(i).nqq(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).IsUndrained
                             End If
 
-                            .PassiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).a 'Set default index
+                            .PassiveSpringsA(i).SoilIndex(stage) = layerBoring.Layers(j).SoilTypeIndex 'Set default index
 
-                            .PassiveSpringsA(i).f(stage) = soilLayers(layerBoring.Layers(j).a).UnitWeightTotal / ForceFactor 'Load first boring total specific weight
-                            .PassiveSpringsA(i).g(stage) = soilLayers(layerBoring.Layers(j).a).UnitWeightDry / ForceFactor 'Load first boring dry specific weight
-                            .PassiveSpringsA(i).e50(stage) = soilLayers(layerBoring.Layers(j).a).e50 / BinaryResources.GetDouble(88)
-                            .PassiveSpringsA(i).k(stage) = soilLayers(layerBoring.Layers(j).a).kReese / ForceFactor * LengthFactor ''kReese in N/cm3 ->t/m2 =N_41_125*t/cm3/(t/cm2)
+                            .PassiveSpringsA(i).f(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UnitWeightTotal / ForceFactor 'Load first boring total specific weight
+                            .PassiveSpringsA(i).g(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).UnitWeightDry / ForceFactor 'Load first boring dry specific weight
+                            .PassiveSpringsA(i).e50(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                            .PassiveSpringsA(i).k(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).kReese / ForceFactor * LengthFactor ''kReese in N/cm3 ->t/m2 =N_41_125*t/cm3/(t/cm2)
 
                             .PassiveSpringsA(i).OCR(0) = layerBoring.Layers(j).OCR
                             .PassiveSpringsA(i).Ko(stage) = layerBoring.Layers(j).Ko
 
-                            .PassiveSpringsA(i).i = soilLayers(layerBoring.Layers(j).a).InterfaceFriction
+                            .PassiveSpringsA(i).i = soilLayers(layerBoring.Layers(j).SoilTypeIndex).InterfaceFriction
 
-                            .PassiveSpringsA(i).Kx(stage) = soilLayers(layerBoring.Layers(j).a).ShearStiffnessZ
+                            .PassiveSpringsA(i).Kx(stage) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).ShearStiffnessZ
 
-                            .PressureAu(i) = soilLayers(layerBoring.Layers(j).a).PoissonRatio
+                            .PressureAu(i) = soilLayers(layerBoring.Layers(j).SoilTypeIndex).PoissonRatio
                         Next
 
                 End Select

@@ -52,12 +52,12 @@ Partial Module SoilSpringSetup
 
                             ' Cohesion is preset here because the two factored branches below set
                             ' only the factors and phi, not c.
-                            c = soilParams(profile.Layers(z).a).Cohesion / Xsw
+                            c = soilParams(profile.Layers(z).SoilTypeIndex).Cohesion / Xsw
 
                             ' Code-specific factors from SoilCodeDefaults win. The first
                             ' GlobalStage case is the fallback. Both need UseInVariation and
                             ' UseMultipleCodes; otherwise unfactored values are used.
-                            If DOMAIN_Spring.SoilCode_Use And soilParams(profile.Layers(z).a).UseInVariation And DOMAIN_Spring.UseMultipleCodes = True Then
+                            If DOMAIN_Spring.SoilCode_Use And soilParams(profile.Layers(z).SoilTypeIndex).UseInVariation And DOMAIN_Spring.UseMultipleCodes = True Then
                                 A = SoilCodeDefaults.Columns(DOMAIN_Spring.SoilCode_Index).Cases(DOMAIN_Spring.SoilCode_Case).F_Su
                                 g = SoilCodeDefaults.Columns(DOMAIN_Spring.SoilCode_Index).Cases(DOMAIN_Spring.SoilCode_Case).F_C
                                 Ksp = SoilCodeDefaults.Columns(DOMAIN_Spring.SoilCode_Index).Cases(DOMAIN_Spring.SoilCode_Case).F_Fr
@@ -65,39 +65,39 @@ Partial Module SoilSpringSetup
                                 ' degrees and Ksp = 1.25, 0.5774 / 1.25 = 0.4619, giving about
                                 ' 24.8 degrees (0.4327 rad). Friction comes from Soils_Deformation
                                 ' here, while cohesion and the other values come from soilParams.
-                                phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).a).FrictionAngle * Math.PI / 180) / Ksp)
+                                phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).SoilTypeIndex).FrictionAngle * Math.PI / 180) / Ksp)
 
                             Else
-                                If soilParams(profile.Layers(z).a).UseInVariation And DOMAIN_Spring.UseMultipleCodes Then
+                                If soilParams(profile.Layers(z).SoilTypeIndex).UseInVariation And DOMAIN_Spring.UseMultipleCodes Then
                                     A = GlobalStage.Cases(0).F_Su
                                     g = GlobalStage.Cases(0).F_C
                                     Ksp = GlobalStage.Cases(0).F_Fr
-                                    phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).a).FrictionAngle * Math.PI / 180) / Ksp)
+                                    phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).SoilTypeIndex).FrictionAngle * Math.PI / 180) / Ksp)
                                 Else
                                     ' Unfactored friction is only converted to radians, e.g. 30
                                     ' degrees gives 0.5236.
-                                    phi = soilParams(profile.Layers(z).a).FrictionAngle * Math.PI / 180
-                                    c = soilParams(profile.Layers(z).a).Cohesion / Xsw
+                                    phi = soilParams(profile.Layers(z).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                                    c = soilParams(profile.Layers(z).SoilTypeIndex).Cohesion / Xsw
                                 End If
                             End If
 
 
                             ' nqq is always True for non-cohesive soil and follows IsUndrained for
                             ' cohesive soil.
-                            If soilParams(profile.Layers(z).a).SoilType <> SoilTypeEnum._Cohesive Then
+                            If soilParams(profile.Layers(z).SoilTypeIndex).SoilType <> SoilTypeEnum._Cohesive Then
                                 ss.ActiveSpringsA(IP).nqq(stage) = True
                                 ss.PassiveSpringsA(IP).nqq(stage) = True
                                 ss.ActiveSpringsB(IP).nqq(stage) = True
                                 ss.PassiveSpringsB(IP).nqq(stage) = True
                             Else
 
-                                ss.ActiveSpringsA(IP).nqq(stage) = soilParams(profile.Layers(z).a).IsUndrained
-                                ss.PassiveSpringsA(IP).nqq(stage) = soilParams(profile.Layers(z).a).IsUndrained
-                                ss.ActiveSpringsB(IP).nqq(stage) = soilParams(profile.Layers(z).a).IsUndrained
-                                ss.PassiveSpringsB(IP).nqq(stage) = soilParams(profile.Layers(z).a).IsUndrained
+                                ss.ActiveSpringsA(IP).nqq(stage) = soilParams(profile.Layers(z).SoilTypeIndex).IsUndrained
+                                ss.PassiveSpringsA(IP).nqq(stage) = soilParams(profile.Layers(z).SoilTypeIndex).IsUndrained
+                                ss.ActiveSpringsB(IP).nqq(stage) = soilParams(profile.Layers(z).SoilTypeIndex).IsUndrained
+                                ss.PassiveSpringsB(IP).nqq(stage) = soilParams(profile.Layers(z).SoilTypeIndex).IsUndrained
                             End If
 
-                            If soilParams(profile.Layers(z).a).SoilType = SoilTypeEnum._Cohesive Then
+                            If soilParams(profile.Layers(z).SoilTypeIndex).SoilType = SoilTypeEnum._Cohesive Then
 
                                 ss.ActiveSpringsA(IP).SoilType(stage) = CSoilType.Cohesive
                                 ss.ActiveSpringsB(IP).SoilType(stage) = CSoilType.Cohesive
@@ -118,19 +118,19 @@ Partial Module SoilSpringSetup
                                     Case UndrainedAnalysis_Types.All_Soils_are_Undrained
 
                                         phi = 0
-                                        c = soilParams(profile.Layers(z).a).UndrainedShearStrength / (Xsw * A)
+                                        c = soilParams(profile.Layers(z).SoilTypeIndex).UndrainedShearStrength / (Xsw * A)
 
                                     Case UndrainedAnalysis_Types.Only_Undrained_Soil_Layers
 
-                                        If soilParams(profile.Layers(z).a).IsUndrained = True Then
-                                            c = soilParams(profile.Layers(z).a).UndrainedShearStrength / (Xsw * A)
+                                        If soilParams(profile.Layers(z).SoilTypeIndex).IsUndrained = True Then
+                                            c = soilParams(profile.Layers(z).SoilTypeIndex).UndrainedShearStrength / (Xsw * A)
                                             phi = 0
                                         End If
 
                                     Case UndrainedAnalysis_Types.Combination
 
-                                        phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).a).FRu * Math.PI / 180) / A)
-                                        c = soilParams(profile.Layers(z).a).UndrainedShearStrength / (A * Xsw)
+                                        phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).SoilTypeIndex).FRu * Math.PI / 180) / A)
+                                        c = soilParams(profile.Layers(z).SoilTypeIndex).UndrainedShearStrength / (A * Xsw)
 
 
                                 End Select
@@ -140,7 +140,7 @@ Partial Module SoilSpringSetup
                                 c = c / g
                             End If
 
-                            ss.ActiveSpringsA(IP).SoilIndex(stage) = profile.Layers(z).a
+                            ss.ActiveSpringsA(IP).SoilIndex(stage) = profile.Layers(z).SoilTypeIndex
                             ss.ActiveSpringsA(IP).e(S) = phi
                             ss.ActiveSpringsA(IP).c(S) = c
 
@@ -152,18 +152,18 @@ Partial Module SoilSpringSetup
                             ss.PassiveSpringsA(IP).c(S) = c
 
 
-                            ss.ActiveSpringsA(IP).f(stage) = soilParams(profile.Layers(z).a).UnitWeightTotal / Xsw
-                            ss.ActiveSpringsA(IP).g(stage) = soilParams(profile.Layers(z).a).UnitWeightDry / Xsw
-                            ss.ActiveSpringsA(IP).e50(stage) = soilParams(profile.Layers(z).a).e50 / BinaryResources.GetDouble(88)
+                            ss.ActiveSpringsA(IP).f(stage) = soilParams(profile.Layers(z).SoilTypeIndex).UnitWeightTotal / Xsw
+                            ss.ActiveSpringsA(IP).g(stage) = soilParams(profile.Layers(z).SoilTypeIndex).UnitWeightDry / Xsw
+                            ss.ActiveSpringsA(IP).e50(stage) = soilParams(profile.Layers(z).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
                             ' Evaluated left to right: (kReese / Xsw) * Xe.
-                            ss.ActiveSpringsA(IP).k(stage) = soilParams(profile.Layers(z).a).kReese / Xsw * Xe
+                            ss.ActiveSpringsA(IP).k(stage) = soilParams(profile.Layers(z).SoilTypeIndex).kReese / Xsw * Xe
 
                             ' OCR is kept at index 1 only, so each stage call overwrites the same
                             ' entry.
                             ss.ActiveSpringsA(IP).OCR(1) = profile.Layers(z).OCR
                             ss.ActiveSpringsA(IP).Ko(stage) = profile.Layers(z).Ko
 
-                            ss.ActiveSpringsB(IP).SoilIndex(stage) = profile.Layers(z).a
+                            ss.ActiveSpringsB(IP).SoilIndex(stage) = profile.Layers(z).SoilTypeIndex
                             ' These copies read the ActiveSpringsA values written just above, so
                             ' ActiveSpringsA must be filled first in this loop.
                             ss.ActiveSpringsB(IP).f(stage) = ss.ActiveSpringsA(IP).f(stage)
@@ -173,7 +173,7 @@ Partial Module SoilSpringSetup
                             ss.ActiveSpringsB(IP).OCR(1) = profile.Layers(z).OCR
                             ss.ActiveSpringsB(IP).Ko(stage) = ss.ActiveSpringsA(IP).Ko(stage)
 
-                            ss.PassiveSpringsB(IP).SoilIndex(stage) = profile.Layers(z).a
+                            ss.PassiveSpringsB(IP).SoilIndex(stage) = profile.Layers(z).SoilTypeIndex
                             ss.PassiveSpringsB(IP).f(stage) = ss.ActiveSpringsA(IP).f(stage)
                             ss.PassiveSpringsB(IP).g(stage) = ss.ActiveSpringsA(IP).g(stage)
                             ss.PassiveSpringsB(IP).e50(stage) = ss.ActiveSpringsA(IP).e50(stage)
@@ -181,7 +181,7 @@ Partial Module SoilSpringSetup
                             ss.PassiveSpringsB(IP).OCR(1) = profile.Layers(z).OCR
                             ss.PassiveSpringsB(IP).Ko(stage) = ss.ActiveSpringsA(IP).Ko(stage)
 
-                            ss.PassiveSpringsA(IP).SoilIndex(stage) = profile.Layers(z).a
+                            ss.PassiveSpringsA(IP).SoilIndex(stage) = profile.Layers(z).SoilTypeIndex
                             ss.PassiveSpringsA(IP).f(stage) = ss.ActiveSpringsA(IP).f(stage)
                             ss.PassiveSpringsA(IP).g(stage) = ss.ActiveSpringsA(IP).g(stage)
                             ss.PassiveSpringsA(IP).e50(stage) = ss.ActiveSpringsA(IP).e50(stage)
@@ -193,17 +193,17 @@ Partial Module SoilSpringSetup
                             ' With one layer, both PressureAu and PressureAv are set here. With
                             ' more layers, the B pass sets PressureAv and the A pass sets
                             ' PressureAu.
-                            ss.PressureAu(IP) = soilParams(profile.Layers(z).a).PoissonRatio
-                            ss.PressureAv(IP) = soilParams(profile.Layers(z).a).PoissonRatio
+                            ss.PressureAu(IP) = soilParams(profile.Layers(z).SoilTypeIndex).PoissonRatio
+                            ss.PressureAv(IP) = soilParams(profile.Layers(z).SoilTypeIndex).PoissonRatio
 
-                            ss.PassiveSpringsA(IP).i = soilParams(profile.Layers(z).a).InterfaceFriction
-                            ss.PassiveSpringsB(IP).i = soilParams(profile.Layers(z).a).InterfaceFriction
-                            ss.ActiveSpringsA(IP).i = soilParams(profile.Layers(z).a).InterfaceFriction
-                            ss.ActiveSpringsB(IP).i = soilParams(profile.Layers(z).a).InterfaceFriction
+                            ss.PassiveSpringsA(IP).i = soilParams(profile.Layers(z).SoilTypeIndex).InterfaceFriction
+                            ss.PassiveSpringsB(IP).i = soilParams(profile.Layers(z).SoilTypeIndex).InterfaceFriction
+                            ss.ActiveSpringsA(IP).i = soilParams(profile.Layers(z).SoilTypeIndex).InterfaceFriction
+                            ss.ActiveSpringsB(IP).i = soilParams(profile.Layers(z).SoilTypeIndex).InterfaceFriction
 
-                            ss.ActiveSpringsA(IP).Kx(stage) = soilParams(profile.Layers(z).a).ShearStiffnessX
+                            ss.ActiveSpringsA(IP).Kx(stage) = soilParams(profile.Layers(z).SoilTypeIndex).ShearStiffnessX
 
-                            ss.ActiveSpringsB(IP).Kx(stage) = soilParams(profile.Layers(z).a).ShearStiffnessX
+                            ss.ActiveSpringsB(IP).Kx(stage) = soilParams(profile.Layers(z).SoilTypeIndex).ShearStiffnessX
 
                         Next IP
 
@@ -252,39 +252,39 @@ Partial Module SoilSpringSetup
                         Ksp = 1
 
 
-                        c = soilParams(profile.Layers(z).a).Cohesion / Xsw
+                        c = soilParams(profile.Layers(z).SoilTypeIndex).Cohesion / Xsw
 
-                        If DOMAIN_Spring.SoilCode_Use And soilParams(profile.Layers(z).a).UseInVariation And DOMAIN_Spring.UseMultipleCodes = True Then
+                        If DOMAIN_Spring.SoilCode_Use And soilParams(profile.Layers(z).SoilTypeIndex).UseInVariation And DOMAIN_Spring.UseMultipleCodes = True Then
                             A = SoilCodeDefaults.Columns(DOMAIN_Spring.SoilCode_Index).Cases(DOMAIN_Spring.SoilCode_Case).F_Su
                             g = SoilCodeDefaults.Columns(DOMAIN_Spring.SoilCode_Index).Cases(DOMAIN_Spring.SoilCode_Case).F_C
                             Ksp = SoilCodeDefaults.Columns(DOMAIN_Spring.SoilCode_Index).Cases(DOMAIN_Spring.SoilCode_Case).F_Fr
-                            phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).a).FrictionAngle * Math.PI / 180) / Ksp)
+                            phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).SoilTypeIndex).FrictionAngle * Math.PI / 180) / Ksp)
 
                         Else
-                            If soilParams(profile.Layers(z).a).UseInVariation And DOMAIN_Spring.UseMultipleCodes Then
+                            If soilParams(profile.Layers(z).SoilTypeIndex).UseInVariation And DOMAIN_Spring.UseMultipleCodes Then
                                 A = GlobalStage.Cases(0).F_Su
                                 g = GlobalStage.Cases(0).F_C
                                 Ksp = GlobalStage.Cases(0).F_Fr
-                                phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).a).FrictionAngle * Math.PI / 180) / Ksp)
+                                phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).SoilTypeIndex).FrictionAngle * Math.PI / 180) / Ksp)
                             Else
-                                phi = soilParams(profile.Layers(z).a).FrictionAngle * Math.PI / 180
-                                c = soilParams(profile.Layers(z).a).Cohesion / Xsw
+                                phi = soilParams(profile.Layers(z).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                                c = soilParams(profile.Layers(z).SoilTypeIndex).Cohesion / Xsw
 
                             End If
                         End If
 
                         ' This pass writes B springs only; the A springs are filled by the second
                         ' pass.
-                        If soilParams(profile.Layers(z).a).SoilType <> SoilTypeEnum._Cohesive Then
+                        If soilParams(profile.Layers(z).SoilTypeIndex).SoilType <> SoilTypeEnum._Cohesive Then
                             ss.ActiveSpringsB(IP).nqq(stage) = True
                             ss.PassiveSpringsB(IP).nqq(stage) = True
 
                         Else
-                            ss.ActiveSpringsB(IP).nqq(stage) = soilParams(profile.Layers(z).a).IsUndrained
-                            ss.PassiveSpringsB(IP).nqq(stage) = soilParams(profile.Layers(z).a).IsUndrained
+                            ss.ActiveSpringsB(IP).nqq(stage) = soilParams(profile.Layers(z).SoilTypeIndex).IsUndrained
+                            ss.PassiveSpringsB(IP).nqq(stage) = soilParams(profile.Layers(z).SoilTypeIndex).IsUndrained
                         End If
 
-                        If soilParams(profile.Layers(z).a).SoilType = SoilTypeEnum._Cohesive Then
+                        If soilParams(profile.Layers(z).SoilTypeIndex).SoilType = SoilTypeEnum._Cohesive Then
 
                             ss.ActiveSpringsB(IP).SoilType(stage) = CSoilType.Cohesive
                             ss.PassiveSpringsB(IP).SoilType(stage) = CSoilType.Cohesive
@@ -297,19 +297,19 @@ Partial Module SoilSpringSetup
                                 Case UndrainedAnalysis_Types.All_Soils_are_Undrained
 
                                     phi = 0
-                                    c = soilParams(profile.Layers(z).a).UndrainedShearStrength / (A * Xsw)
+                                    c = soilParams(profile.Layers(z).SoilTypeIndex).UndrainedShearStrength / (A * Xsw)
 
                                 Case UndrainedAnalysis_Types.Only_Undrained_Soil_Layers
 
-                                    If soilParams(profile.Layers(z).a).IsUndrained = True Then
-                                        c = soilParams(profile.Layers(z).a).UndrainedShearStrength / (A * Xsw)
+                                    If soilParams(profile.Layers(z).SoilTypeIndex).IsUndrained = True Then
+                                        c = soilParams(profile.Layers(z).SoilTypeIndex).UndrainedShearStrength / (A * Xsw)
                                         phi = 0
                                     End If
 
                                 Case UndrainedAnalysis_Types.Combination
 
-                                    phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).a).FRu * Math.PI / 180) / A)
-                                    c = soilParams(profile.Layers(z).a).UndrainedShearStrength / (A * Xsw)
+                                    phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).SoilTypeIndex).FRu * Math.PI / 180) / A)
+                                    c = soilParams(profile.Layers(z).SoilTypeIndex).UndrainedShearStrength / (A * Xsw)
                             End Select
                         Else
                             c = c / g
@@ -323,19 +323,19 @@ Partial Module SoilSpringSetup
                         ss.PassiveSpringsB(IP).e(S) = phi
                         ss.PassiveSpringsB(IP).c(S) = c
 
-                        ss.ActiveSpringsB(IP).SoilIndex(stage) = profile.Layers(z).a
-                        ss.ActiveSpringsB(IP).f(stage) = soilParams(profile.Layers(z).a).UnitWeightTotal / Xsw
-                        ss.ActiveSpringsB(IP).g(stage) = soilParams(profile.Layers(z).a).UnitWeightDry / Xsw
-                        ss.ActiveSpringsB(IP).e50(stage) = soilParams(profile.Layers(z).a).e50 / BinaryResources.GetDouble(88)
-                        ss.ActiveSpringsB(IP).k(stage) = soilParams(profile.Layers(z).a).kReese / Xsw * Xe
+                        ss.ActiveSpringsB(IP).SoilIndex(stage) = profile.Layers(z).SoilTypeIndex
+                        ss.ActiveSpringsB(IP).f(stage) = soilParams(profile.Layers(z).SoilTypeIndex).UnitWeightTotal / Xsw
+                        ss.ActiveSpringsB(IP).g(stage) = soilParams(profile.Layers(z).SoilTypeIndex).UnitWeightDry / Xsw
+                        ss.ActiveSpringsB(IP).e50(stage) = soilParams(profile.Layers(z).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                        ss.ActiveSpringsB(IP).k(stage) = soilParams(profile.Layers(z).SoilTypeIndex).kReese / Xsw * Xe
 
                         ss.ActiveSpringsB(IP).OCR(1) = profile.Layers(z).OCR
                         ss.ActiveSpringsB(IP).Ko(stage) = profile.Layers(z).Ko
 
-                        ss.ActiveSpringsB(IP).i = soilParams(profile.Layers(z).a).InterfaceFriction
-                        ss.ActiveSpringsB(IP).Kx(stage) = soilParams(profile.Layers(z).a).ShearStiffnessX
+                        ss.ActiveSpringsB(IP).i = soilParams(profile.Layers(z).SoilTypeIndex).InterfaceFriction
+                        ss.ActiveSpringsB(IP).Kx(stage) = soilParams(profile.Layers(z).SoilTypeIndex).ShearStiffnessX
 
-                        ss.PassiveSpringsB(IP).SoilIndex(stage) = profile.Layers(z).a
+                        ss.PassiveSpringsB(IP).SoilIndex(stage) = profile.Layers(z).SoilTypeIndex
                         ' Copies read the ActiveSpringsB values set just above, so those lines
                         ' must stay first.
                         ss.PassiveSpringsB(IP).f(stage) = ss.ActiveSpringsB(IP).f(stage)
@@ -346,9 +346,9 @@ Partial Module SoilSpringSetup
                         ss.PassiveSpringsB(IP).OCR(1) = profile.Layers(z).OCR
                         ss.PassiveSpringsB(IP).Ko(stage) = profile.Layers(z).Ko
 
-                        ss.PressureAv(IP) = soilParams(profile.Layers(z).a).PoissonRatio
-                        ss.PassiveSpringsB(IP).i = soilParams(profile.Layers(z).a).InterfaceFriction
-                        ss.PassiveSpringsB(IP).Kx(stage) = soilParams(profile.Layers(z).a).ShearStiffnessX
+                        ss.PressureAv(IP) = soilParams(profile.Layers(z).SoilTypeIndex).PoissonRatio
+                        ss.PassiveSpringsB(IP).i = soilParams(profile.Layers(z).SoilTypeIndex).InterfaceFriction
+                        ss.PassiveSpringsB(IP).Kx(stage) = soilParams(profile.Layers(z).SoilTypeIndex).ShearStiffnessX
                     Next IP
 
                     ' The A pass restarts its layer walk at the top layer. Its boundary test is
@@ -374,36 +374,36 @@ Partial Module SoilSpringSetup
                         Ksp = 1
 
 
-                        c = soilParams(profile.Layers(z).a).Cohesion / Xsw
+                        c = soilParams(profile.Layers(z).SoilTypeIndex).Cohesion / Xsw
 
-                        If DOMAIN_Spring.SoilCode_Use And soilParams(profile.Layers(z).a).UseInVariation And DOMAIN_Spring.UseMultipleCodes = True Then
+                        If DOMAIN_Spring.SoilCode_Use And soilParams(profile.Layers(z).SoilTypeIndex).UseInVariation And DOMAIN_Spring.UseMultipleCodes = True Then
                             A = SoilCodeDefaults.Columns(DOMAIN_Spring.SoilCode_Index).Cases(DOMAIN_Spring.SoilCode_Case).F_Su
                             g = SoilCodeDefaults.Columns(DOMAIN_Spring.SoilCode_Index).Cases(DOMAIN_Spring.SoilCode_Case).F_C
                             Ksp = SoilCodeDefaults.Columns(DOMAIN_Spring.SoilCode_Index).Cases(DOMAIN_Spring.SoilCode_Case).F_Fr
-                            phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).a).FrictionAngle * Math.PI / 180) / Ksp)
+                            phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).SoilTypeIndex).FrictionAngle * Math.PI / 180) / Ksp)
 
                         Else
-                            If soilParams(profile.Layers(z).a).UseInVariation And DOMAIN_Spring.UseMultipleCodes Then
+                            If soilParams(profile.Layers(z).SoilTypeIndex).UseInVariation And DOMAIN_Spring.UseMultipleCodes Then
                                 A = GlobalStage.Cases(0).F_Su
                                 g = GlobalStage.Cases(0).F_C
                                 Ksp = GlobalStage.Cases(0).F_Fr
-                                phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).a).FrictionAngle * Math.PI / 180) / Ksp)
+                                phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).SoilTypeIndex).FrictionAngle * Math.PI / 180) / Ksp)
                             Else
-                                phi = soilParams(profile.Layers(z).a).FrictionAngle * Math.PI / 180
-                                c = soilParams(profile.Layers(z).a).Cohesion / Xsw
+                                phi = soilParams(profile.Layers(z).SoilTypeIndex).FrictionAngle * Math.PI / 180
+                                c = soilParams(profile.Layers(z).SoilTypeIndex).Cohesion / Xsw
                             End If
                         End If
 
 
-                        If soilParams(profile.Layers(z).a).SoilType <> SoilTypeEnum._Cohesive Then
+                        If soilParams(profile.Layers(z).SoilTypeIndex).SoilType <> SoilTypeEnum._Cohesive Then
                             ss.ActiveSpringsA(IP).nqq(stage) = True
                             ss.PassiveSpringsA(IP).nqq(stage) = True
                         Else
-                            ss.ActiveSpringsA(IP).nqq(stage) = soilParams(profile.Layers(z).a).IsUndrained
-                            ss.PassiveSpringsA(IP).nqq(stage) = soilParams(profile.Layers(z).a).IsUndrained
+                            ss.ActiveSpringsA(IP).nqq(stage) = soilParams(profile.Layers(z).SoilTypeIndex).IsUndrained
+                            ss.PassiveSpringsA(IP).nqq(stage) = soilParams(profile.Layers(z).SoilTypeIndex).IsUndrained
                         End If
 
-                        If soilParams(profile.Layers(z).a).SoilType = SoilTypeEnum._Cohesive Then
+                        If soilParams(profile.Layers(z).SoilTypeIndex).SoilType = SoilTypeEnum._Cohesive Then
                             ss.ActiveSpringsA(IP).SoilType(stage) = CSoilType.Cohesive
                             ss.PassiveSpringsA(IP).SoilType(stage) = CSoilType.Cohesive
 
@@ -415,19 +415,19 @@ Partial Module SoilSpringSetup
                                 Case UndrainedAnalysis_Types.All_Soils_are_Undrained
 
                                     phi = 0
-                                    c = soilParams(profile.Layers(z).a).UndrainedShearStrength / (Xsw * A)
+                                    c = soilParams(profile.Layers(z).SoilTypeIndex).UndrainedShearStrength / (Xsw * A)
 
                                 Case UndrainedAnalysis_Types.Only_Undrained_Soil_Layers
 
-                                    If soilParams(profile.Layers(z).a).IsUndrained = True Then
-                                        c = soilParams(profile.Layers(z).a).UndrainedShearStrength / (Xsw * A)
+                                    If soilParams(profile.Layers(z).SoilTypeIndex).IsUndrained = True Then
+                                        c = soilParams(profile.Layers(z).SoilTypeIndex).UndrainedShearStrength / (Xsw * A)
                                         phi = 0
                                     End If
 
                                 Case UndrainedAnalysis_Types.Combination
 
-                                    c = soilParams(profile.Layers(z).a).UndrainedShearStrength / (A * Xsw)
-                                    phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).a).FRu * Math.PI / 180) / A)
+                                    c = soilParams(profile.Layers(z).SoilTypeIndex).UndrainedShearStrength / (A * Xsw)
+                                    phi = Math.Atan(Math.Tan(Soils_Deformation(profile.Layers(z).SoilTypeIndex).FRu * Math.PI / 180) / A)
                             End Select
                         Else
                             c = c / g
@@ -439,28 +439,28 @@ Partial Module SoilSpringSetup
                         ss.PassiveSpringsA(IP).e(S) = phi
                         ss.PassiveSpringsA(IP).c(S) = c
 
-                        ss.ActiveSpringsA(IP).SoilIndex(stage) = profile.Layers(z).a
-                        ss.ActiveSpringsA(IP).f(stage) = soilParams(profile.Layers(z).a).UnitWeightTotal / Xsw
-                        ss.ActiveSpringsA(IP).g(stage) = soilParams(profile.Layers(z).a).UnitWeightDry / Xsw
-                        ss.ActiveSpringsA(IP).e50(stage) = soilParams(profile.Layers(z).a).e50 / BinaryResources.GetDouble(88)
-                        ss.ActiveSpringsA(IP).k(stage) = soilParams(profile.Layers(z).a).kReese / Xsw * Xe
+                        ss.ActiveSpringsA(IP).SoilIndex(stage) = profile.Layers(z).SoilTypeIndex
+                        ss.ActiveSpringsA(IP).f(stage) = soilParams(profile.Layers(z).SoilTypeIndex).UnitWeightTotal / Xsw
+                        ss.ActiveSpringsA(IP).g(stage) = soilParams(profile.Layers(z).SoilTypeIndex).UnitWeightDry / Xsw
+                        ss.ActiveSpringsA(IP).e50(stage) = soilParams(profile.Layers(z).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                        ss.ActiveSpringsA(IP).k(stage) = soilParams(profile.Layers(z).SoilTypeIndex).kReese / Xsw * Xe
 
                         ss.ActiveSpringsA(IP).OCR(1) = profile.Layers(z).OCR
                         ss.ActiveSpringsA(IP).Ko(stage) = profile.Layers(z).Ko
-                        ss.ActiveSpringsA(IP).i = soilParams(profile.Layers(z).a).InterfaceFriction
-                        ss.ActiveSpringsA(IP).Kx(stage) = soilParams(profile.Layers(z).a).ShearStiffnessX
+                        ss.ActiveSpringsA(IP).i = soilParams(profile.Layers(z).SoilTypeIndex).InterfaceFriction
+                        ss.ActiveSpringsA(IP).Kx(stage) = soilParams(profile.Layers(z).SoilTypeIndex).ShearStiffnessX
 
-                        ss.PassiveSpringsA(IP).SoilIndex(stage) = profile.Layers(z).a
+                        ss.PassiveSpringsA(IP).SoilIndex(stage) = profile.Layers(z).SoilTypeIndex
                         ss.PassiveSpringsA(IP).f(stage) = ss.ActiveSpringsA(IP).f(stage)
                         ss.PassiveSpringsA(IP).g(stage) = ss.ActiveSpringsA(IP).g(stage)
                         ss.PassiveSpringsA(IP).e50(stage) = ss.ActiveSpringsA(IP).e50(stage)
                         ss.PassiveSpringsA(IP).k(stage) = ss.ActiveSpringsA(IP).k(stage)
                         ss.PassiveSpringsA(IP).OCR(1) = profile.Layers(z).OCR
                         ss.PassiveSpringsA(IP).Ko(stage) = profile.Layers(z).Ko
-                        ss.PressureAu(IP) = soilParams(profile.Layers(z).a).PoissonRatio
+                        ss.PressureAu(IP) = soilParams(profile.Layers(z).SoilTypeIndex).PoissonRatio
 
-                        ss.PassiveSpringsA(IP).i = soilParams(profile.Layers(z).a).InterfaceFriction
-                        ss.PassiveSpringsA(IP).Kx(stage) = soilParams(profile.Layers(z).a).ShearStiffnessX
+                        ss.PassiveSpringsA(IP).i = soilParams(profile.Layers(z).SoilTypeIndex).InterfaceFriction
+                        ss.PassiveSpringsA(IP).Kx(stage) = soilParams(profile.Layers(z).SoilTypeIndex).ShearStiffnessX
 
 
                     Next IP

@@ -51,14 +51,14 @@ Partial Module SoilSpringSetup
                             F_Su = 1.0
                             F_C = 1.0
                             F_Fr_Geogrid = 1.0
-                            C_Value = SP_User.Item(SRD.Layers(NR).a).Cohesion / Length_Correction_Factor
+                            C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).Cohesion / Length_Correction_Factor
 
                             ' The factor source is chosen here. When code factors are in use and
                             ' UseMultipleCodes is 1, the factors come from the SoilCodeDefaults
                             ' column and case. Otherwise, if the layer varies and UseMultipleCodes
                             ' is nonzero, they come from SC.Cases(1). Otherwise the values are
                             ' used unfactored.
-                            If LD.SoilCode_Use And SP_User.Item(SRD.Layers(NR).a).UseInVariation And LD.UseMultipleCodes = 1 Then
+                            If LD.SoilCode_Use And SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UseInVariation And LD.UseMultipleCodes = 1 Then
                                 F_Su = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_Su
                                 F_C = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_C
                                 F_Fr_Geogrid = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_Fr
@@ -66,33 +66,33 @@ Partial Module SoilSpringSetup
                                 ' SP_Reference, not SP_User. For example, phi = 30° with F = 1.25
                                 ' gives atan(0.4619) = 24.8°, or 0.4327 rad. A factor of 0 gives
                                 ' pi/2.
-                                FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
-                            ElseIf SP_User.Item(SRD.Layers(NR).a).UseInVariation And LD.UseMultipleCodes Then
+                                FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
+                            ElseIf SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UseInVariation And LD.UseMultipleCodes Then
                                 F_Su = SC.Cases(1).F_Su
                                 F_C = SC.Cases(1).F_C
                                 F_Fr_Geogrid = SC.Cases(1).F_Fr
-                                FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
+                                FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
                             Else
                                 ' In the unfactored branch F_C and F_Su stay at 1.0, so the later
                                 ' divisions leave cohesion and Su unchanged apart from the length
                                 ' factor.
-                                FR = SP_User.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0
-                                C_Value = SP_User.Item(SRD.Layers(NR).a).Cohesion / Length_Correction_Factor
+                                FR = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0
+                                C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).Cohesion / Length_Correction_Factor
                             End If
                             ' Every soil type other than 0 always gets nqq = True. For type 0, nqq
                             ' follows the layer's IsUndrained flag.
-                            If SP_User.Item(SRD.Layers(NR).a).SoilType <> 0 Then
+                            If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).SoilType <> 0 Then
                                 XSPR.ActiveSpringsA(layer).nqq(i) = True
                                 XSPR.ActiveSpringsB(layer).nqq(i) = True
                             Else
-                                XSPR.ActiveSpringsA(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).a).IsUndrained
-                                XSPR.ActiveSpringsB(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).a).IsUndrained
+                                XSPR.ActiveSpringsA(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained
+                                XSPR.ActiveSpringsB(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained
                             End If
 
                             ' Only soil type 0 has its SoilType slot written and goes through the
                             ' undrained method. Other types keep whatever SoilType value the
                             ' spring already held.
-                            If SP_User.Item(SRD.Layers(NR).a).SoilType = 0 Then
+                            If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).SoilType = 0 Then
                                 XSPR.ActiveSpringsA(layer).SoilType(i) = 0
                                 XSPR.ActiveSpringsB(layer).SoilType(i) = 0
                                 ' In method 0 the friction is kept and the cohesion is divided by
@@ -107,17 +107,17 @@ Partial Module SoilSpringSetup
                                         C_Value = C_Value / F_C
                                     Case Is = 1
                                         FR = 0.0
-                                        C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                        C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
 
                                     Case Is = 2
-                                        If SP_User.Item(SRD.Layers(NR).a).IsUndrained Then
-                                            C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                        If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained Then
+                                            C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
                                             FR = 0.0
                                         End If
 
                                     Case Is = 3
-                                        FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FRu * Math.PI / 180.0) / F_Su)
-                                        C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                        FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FRu * Math.PI / 180.0) / F_Su)
+                                        C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
 
                                 End Select
 
@@ -127,24 +127,24 @@ Partial Module SoilSpringSetup
                             End If
                             ' The e and c values go to slot j, while the remaining properties go
                             ' to slot i.
-                            XSPR.ActiveSpringsA(layer).SoilIndex(i) = SRD.Layers(NR).a
+                            XSPR.ActiveSpringsA(layer).SoilIndex(i) = SRD.Layers(NR).SoilTypeIndex
                             XSPR.ActiveSpringsA(layer).e(j) = FR
                             XSPR.ActiveSpringsA(layer).c(j) = C_Value
                             XSPR.ActiveSpringsB(layer).e(j) = FR
                             XSPR.ActiveSpringsB(layer).c(j) = C_Value
-                            XSPR.ActiveSpringsA(layer).f(i) = SP_User.Item(SRD.Layers(NR).a).UnitWeightTotal / Length_Correction_Factor
-                            XSPR.ActiveSpringsA(layer).g(i) = SP_User.Item(SRD.Layers(NR).a).UnitWeightDry / Length_Correction_Factor
+                            XSPR.ActiveSpringsA(layer).f(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UnitWeightTotal / Length_Correction_Factor
+                            XSPR.ActiveSpringsA(layer).g(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UnitWeightDry / Length_Correction_Factor
                             ' e50 is divided by 100. For example, 0.5 is stored as 0.005.
-                            XSPR.ActiveSpringsA(layer).e50(i) = SP_User.Item(SRD.Layers(NR).a).e50 / 100.0
+                            XSPR.ActiveSpringsA(layer).e50(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).e50 / 100.0
                             ' k = kReese · w · z³. For example, kReese = 100, w = 2 and z = 1.5
                             ' give 675.
-                            XSPR.ActiveSpringsA(layer).k(i) = SP_User.Item(SRD.Layers(NR).a).kReese / Length_Correction_Factor * Length_Correction_Factor_Ep
+                            XSPR.ActiveSpringsA(layer).k(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).kReese / Length_Correction_Factor * Length_Correction_Factor_Ep
                             ' OCR is always written to slot 1, whatever the stage, so each call
                             ' overwrites it.
                             XSPR.ActiveSpringsA(layer).OCR(1) = SRD.Layers(NR).OCR
                             XSPR.ActiveSpringsA(layer).Ko(i) = SRD.Layers(NR).Ko
 
-                            XSPR.ActiveSpringsB(layer).SoilIndex(i) = SRD.Layers(NR).a
+                            XSPR.ActiveSpringsB(layer).SoilIndex(i) = SRD.Layers(NR).SoilTypeIndex
                             ' Side B copies the values just written to side A, so the A
                             ' assignments must come first.
                             XSPR.ActiveSpringsB(layer).f(i) = XSPR.ActiveSpringsA(layer).f(i)
@@ -156,12 +156,12 @@ Partial Module SoilSpringSetup
 
                             ' The Poisson ratio is stored per node, not per stage. The passive
                             ' pass below writes it again, so the final value comes from that pass.
-                            XSPR.PressureAu(layer) = SP_User.Item(SRD.Layers(NR).a).PoissonRatio
-                            XSPR.PressureAv(layer) = SP_User.Item(SRD.Layers(NR).a).PoissonRatio
-                            XSPR.ActiveSpringsA(layer).i = SP_User.Item(SRD.Layers(NR).a).InterfaceFriction
-                            XSPR.ActiveSpringsB(layer).i = SP_User.Item(SRD.Layers(NR).a).InterfaceFriction
-                            XSPR.ActiveSpringsA(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).a).ShearStiffnessX
-                            XSPR.ActiveSpringsB(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).a).ShearStiffnessX
+                            XSPR.PressureAu(layer) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).PoissonRatio
+                            XSPR.PressureAv(layer) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).PoissonRatio
+                            XSPR.ActiveSpringsA(layer).i = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).InterfaceFriction
+                            XSPR.ActiveSpringsB(layer).i = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).InterfaceFriction
+                            XSPR.ActiveSpringsA(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).ShearStiffnessX
+                            XSPR.ActiveSpringsB(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).ShearStiffnessX
                         Next layer
 
 
@@ -193,29 +193,29 @@ Partial Module SoilSpringSetup
                         F_Fr_Geogrid = 1.0
                         ' The factor selection and undrained handling below follow the same rules
                         ' as in the no-layer branch.
-                        C_Value = SP_User.Item(SRD.Layers(NR).a).Cohesion / Length_Correction_Factor
+                        C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).Cohesion / Length_Correction_Factor
 
-                        If LD.SoilCode_Use And SP_User.Item(SRD.Layers(NR).a).UseInVariation And LD.UseMultipleCodes = 1 Then
+                        If LD.SoilCode_Use And SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UseInVariation And LD.UseMultipleCodes = 1 Then
                             F_Su = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_Su
                             F_C = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_C
                             F_Fr_Geogrid = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_Fr
-                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
-                        ElseIf SP_User.Item(SRD.Layers(NR).a).UseInVariation And LD.UseMultipleCodes Then
+                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
+                        ElseIf SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UseInVariation And LD.UseMultipleCodes Then
                             F_Su = SC.Cases(1).F_Su
                             F_C = SC.Cases(1).F_C
                             F_Fr_Geogrid = SC.Cases(1).F_Fr
-                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
+                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
                         Else
-                            FR = SP_User.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0
-                            C_Value = SP_User.Item(SRD.Layers(NR).a).Cohesion / Length_Correction_Factor
+                            FR = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0
+                            C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).Cohesion / Length_Correction_Factor
                         End If
-                        If SP_User.Item(SRD.Layers(NR).a).SoilType <> 0 Then
+                        If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).SoilType <> 0 Then
                             XSPR.ActiveSpringsB(layer).nqq(i) = True
                         Else
-                            XSPR.ActiveSpringsB(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).a).IsUndrained
+                            XSPR.ActiveSpringsB(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained
                         End If
 
-                        If SP_User.Item(SRD.Layers(NR).a).SoilType = 0 Then
+                        If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).SoilType = 0 Then
                             XSPR.ActiveSpringsB(layer).SoilType(i) = 0
                             Select Case LD.UndrainedAnalysis
                                 Case Is = 0
@@ -223,17 +223,17 @@ Partial Module SoilSpringSetup
 
                                 Case Is = 1
                                     FR = 0.0
-                                    C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (F_Su * Length_Correction_Factor)
+                                    C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (F_Su * Length_Correction_Factor)
 
                                 Case Is = 2
-                                    If SP_User.Item(SRD.Layers(NR).a).IsUndrained Then
-                                        C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (F_Su * Length_Correction_Factor)
+                                    If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained Then
+                                        C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (F_Su * Length_Correction_Factor)
                                         FR = 0.0
                                     End If
 
                                 Case Is = 3
-                                    FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FRu * Math.PI / 180.0) / F_Su)
-                                    C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (F_Su * Length_Correction_Factor)
+                                    FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FRu * Math.PI / 180.0) / F_Su)
+                                    C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (F_Su * Length_Correction_Factor)
 
                             End Select
                         Else
@@ -242,16 +242,16 @@ Partial Module SoilSpringSetup
 
                         XSPR.ActiveSpringsB(layer).e(j) = FR
                         XSPR.ActiveSpringsB(layer).c(j) = C_Value
-                        XSPR.ActiveSpringsB(layer).SoilIndex(i) = SRD.Layers(NR).a
-                        XSPR.ActiveSpringsB(layer).f(i) = SP_User.Item(SRD.Layers(NR).a).UnitWeightTotal / Length_Correction_Factor
-                        XSPR.ActiveSpringsB(layer).g(i) = SP_User.Item(SRD.Layers(NR).a).UnitWeightDry / Length_Correction_Factor
-                        XSPR.ActiveSpringsB(layer).e50(i) = SP_User.Item(SRD.Layers(NR).a).e50 / 100.0
-                        XSPR.ActiveSpringsB(layer).k(i) = SP_User.Item(SRD.Layers(NR).a).kReese / Length_Correction_Factor * Length_Correction_Factor_Ep
+                        XSPR.ActiveSpringsB(layer).SoilIndex(i) = SRD.Layers(NR).SoilTypeIndex
+                        XSPR.ActiveSpringsB(layer).f(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UnitWeightTotal / Length_Correction_Factor
+                        XSPR.ActiveSpringsB(layer).g(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UnitWeightDry / Length_Correction_Factor
+                        XSPR.ActiveSpringsB(layer).e50(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).e50 / 100.0
+                        XSPR.ActiveSpringsB(layer).k(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).kReese / Length_Correction_Factor * Length_Correction_Factor_Ep
                         XSPR.ActiveSpringsB(layer).OCR(1) = SRD.Layers(NR).OCR
                         XSPR.ActiveSpringsB(layer).Ko(i) = SRD.Layers(NR).Ko
-                        XSPR.ActiveSpringsB(layer).i = SP_User.Item(SRD.Layers(NR).a).InterfaceFriction
-                        XSPR.ActiveSpringsB(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).a).ShearStiffnessX
-                        XSPR.PressureAv(layer) = SP_User.Item(SRD.Layers(NR).a).PoissonRatio
+                        XSPR.ActiveSpringsB(layer).i = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).InterfaceFriction
+                        XSPR.ActiveSpringsB(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).ShearStiffnessX
+                        XSPR.PressureAv(layer) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).PoissonRatio
 
 
                     Next layer
@@ -272,29 +272,29 @@ Partial Module SoilSpringSetup
                         F_Su = 1.0
                         F_C = 1.0
                         F_Fr_Geogrid = 1.0
-                        C_Value = SP_User.Item(SRD.Layers(NR).a).Cohesion / Length_Correction_Factor
+                        C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).Cohesion / Length_Correction_Factor
 
-                        If LD.SoilCode_Use And SP_User.Item(SRD.Layers(NR).a).UseInVariation And LD.UseMultipleCodes = 1 Then
+                        If LD.SoilCode_Use And SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UseInVariation And LD.UseMultipleCodes = 1 Then
                             F_Su = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_Su
                             F_C = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_C
                             F_Fr_Geogrid = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_Fr
-                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
-                        ElseIf SP_User.Item(SRD.Layers(NR).a).UseInVariation And LD.UseMultipleCodes Then
+                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
+                        ElseIf SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UseInVariation And LD.UseMultipleCodes Then
                             F_Su = SC.Cases(1).F_Su
                             F_C = SC.Cases(1).F_C
                             F_Fr_Geogrid = SC.Cases(1).F_Fr
-                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
+                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
                         Else
-                            FR = SP_User.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0
-                            C_Value = SP_User.Item(SRD.Layers(NR).a).Cohesion / Length_Correction_Factor
+                            FR = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0
+                            C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).Cohesion / Length_Correction_Factor
                         End If
-                        If SP_User.Item(SRD.Layers(NR).a).SoilType <> 0 Then
+                        If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).SoilType <> 0 Then
                             XSPR.ActiveSpringsA(layer).nqq(i) = True
                         Else
-                            XSPR.ActiveSpringsA(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).a).IsUndrained
+                            XSPR.ActiveSpringsA(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained
                         End If
 
-                        If SP_User.Item(SRD.Layers(NR).a).SoilType = 0 Then
+                        If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).SoilType = 0 Then
                             XSPR.ActiveSpringsA(layer).SoilType(i) = 0
                             Select Case LD.UndrainedAnalysis
                                 Case Is = 0
@@ -302,17 +302,17 @@ Partial Module SoilSpringSetup
 
                                 Case Is = 1
                                     FR = 0.0
-                                    C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                    C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
 
                                 Case Is = 2
-                                    If SP_User.Item(SRD.Layers(NR).a).IsUndrained Then
-                                        C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                    If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained Then
+                                        C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
                                         FR = 0.0
                                     End If
 
                                 Case Is = 3
-                                    FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FRu * Math.PI / 180.0) / F_Su)
-                                    C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                    FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FRu * Math.PI / 180.0) / F_Su)
+                                    C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
 
                             End Select
                         Else
@@ -321,19 +321,19 @@ Partial Module SoilSpringSetup
                         End If
                         XSPR.ActiveSpringsA(layer).e(j) = FR
                         XSPR.ActiveSpringsA(layer).c(j) = C_Value
-                        XSPR.ActiveSpringsA(layer).SoilIndex(i) = SRD.Layers(NR).a
-                        XSPR.ActiveSpringsA(layer).f(i) = SP_User.Item(SRD.Layers(NR).a).UnitWeightTotal / Length_Correction_Factor
-                        XSPR.ActiveSpringsA(layer).g(i) = SP_User.Item(SRD.Layers(NR).a).UnitWeightDry / Length_Correction_Factor
-                        XSPR.ActiveSpringsA(layer).e50(i) = SP_User.Item(SRD.Layers(NR).a).e50 / 100.0
-                        XSPR.ActiveSpringsA(layer).k(i) = SP_User.Item(SRD.Layers(NR).a).kReese / Length_Correction_Factor * Length_Correction_Factor_Ep
+                        XSPR.ActiveSpringsA(layer).SoilIndex(i) = SRD.Layers(NR).SoilTypeIndex
+                        XSPR.ActiveSpringsA(layer).f(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UnitWeightTotal / Length_Correction_Factor
+                        XSPR.ActiveSpringsA(layer).g(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UnitWeightDry / Length_Correction_Factor
+                        XSPR.ActiveSpringsA(layer).e50(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).e50 / 100.0
+                        XSPR.ActiveSpringsA(layer).k(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).kReese / Length_Correction_Factor * Length_Correction_Factor_Ep
                         XSPR.ActiveSpringsA(layer).OCR(1) = SRD.Layers(NR).OCR
                         XSPR.ActiveSpringsA(layer).Ko(i) = SRD.Layers(NR).Ko
-                        XSPR.ActiveSpringsA(layer).i = SP_User.Item(SRD.Layers(NR).a).InterfaceFriction
-                        XSPR.ActiveSpringsA(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).a).ShearStiffnessX
+                        XSPR.ActiveSpringsA(layer).i = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).InterfaceFriction
+                        XSPR.ActiveSpringsA(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).ShearStiffnessX
 
                         ' Side A writes only PressureAu, and the side B sweep wrote only
                         ' PressureAv.
-                        XSPR.PressureAu(layer) = SP_User.Item(SRD.Layers(NR).a).PoissonRatio
+                        XSPR.PressureAu(layer) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).PoissonRatio
                     Next layer
 
 
@@ -353,30 +353,30 @@ Partial Module SoilSpringSetup
                             F_Su = 1.0
                             F_C = 1.0
                             F_Fr_Geogrid = 1.0
-                            C_Value = SP_User.Item(SRD.Layers(NR).a).Cohesion / Length_Correction_Factor
+                            C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).Cohesion / Length_Correction_Factor
 
-                            If LD.SoilCode_Use And SP_User.Item(SRD.Layers(NR).a).UseInVariation And LD.UseMultipleCodes = 1 Then
+                            If LD.SoilCode_Use And SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UseInVariation And LD.UseMultipleCodes = 1 Then
                                 F_Su = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_Su
                                 F_C = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_C
                                 F_Fr_Geogrid = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_Fr
-                                FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
-                            ElseIf SP_User.Item(SRD.Layers(NR).a).UseInVariation And LD.UseMultipleCodes Then
+                                FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
+                            ElseIf SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UseInVariation And LD.UseMultipleCodes Then
                                 F_Su = SC.Cases(1).F_Su
                                 F_C = SC.Cases(1).F_C
                                 F_Fr_Geogrid = SC.Cases(1).F_Fr
-                                FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
+                                FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
                             Else
-                                FR = SP_User.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0
-                                C_Value = SP_User.Item(SRD.Layers(NR).a).Cohesion / Length_Correction_Factor
+                                FR = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0
+                                C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).Cohesion / Length_Correction_Factor
                             End If
-                            If SP_User.Item(SRD.Layers(NR).a).SoilType <> 0 Then
+                            If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).SoilType <> 0 Then
                                 XSPR.PassiveSpringsA(layer).nqq(i) = True
                                 XSPR.PassiveSpringsB(layer).nqq(i) = True
                             Else
-                                XSPR.PassiveSpringsA(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).a).IsUndrained
-                                XSPR.PassiveSpringsB(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).a).IsUndrained
+                                XSPR.PassiveSpringsA(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained
+                                XSPR.PassiveSpringsB(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained
                             End If
-                            If SP_User.Item(SRD.Layers(NR).a).SoilType = 0 Then
+                            If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).SoilType = 0 Then
                                 XSPR.PassiveSpringsA(layer).SoilType(i) = 0
                                 XSPR.PassiveSpringsB(layer).SoilType(i) = 0
                                 Select Case LD.UndrainedAnalysis
@@ -385,17 +385,17 @@ Partial Module SoilSpringSetup
 
                                     Case Is = 1
                                         FR = 0.0
-                                        C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                        C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
 
                                     Case Is = 2
-                                        If SP_User.Item(SRD.Layers(NR).a).IsUndrained Then
-                                            C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                        If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained Then
+                                            C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
                                             FR = 0.0
                                         End If
 
                                     Case Is = 3
-                                        FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FRu * Math.PI / 180.0) / F_Su)
-                                        C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                        FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FRu * Math.PI / 180.0) / F_Su)
+                                        C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
 
                                 End Select
 
@@ -404,20 +404,20 @@ Partial Module SoilSpringSetup
 
                             End If
 
-                            XSPR.PassiveSpringsA(layer).SoilIndex(i) = SRD.Layers(NR).a
+                            XSPR.PassiveSpringsA(layer).SoilIndex(i) = SRD.Layers(NR).SoilTypeIndex
                             XSPR.PassiveSpringsA(layer).e(j) = FR
                             XSPR.PassiveSpringsA(layer).c(j) = C_Value
                             XSPR.PassiveSpringsB(layer).e(j) = FR
                             XSPR.PassiveSpringsB(layer).c(j) = C_Value
 
-                            XSPR.PassiveSpringsA(layer).f(i) = SP_User.Item(SRD.Layers(NR).a).UnitWeightTotal / Length_Correction_Factor
-                            XSPR.PassiveSpringsA(layer).g(i) = SP_User.Item(SRD.Layers(NR).a).UnitWeightDry / Length_Correction_Factor
-                            XSPR.PassiveSpringsA(layer).e50(i) = SP_User.Item(SRD.Layers(NR).a).e50 / 100.0
-                            XSPR.PassiveSpringsA(layer).k(i) = SP_User.Item(SRD.Layers(NR).a).kReese / Length_Correction_Factor * Length_Correction_Factor_Ep
+                            XSPR.PassiveSpringsA(layer).f(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UnitWeightTotal / Length_Correction_Factor
+                            XSPR.PassiveSpringsA(layer).g(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UnitWeightDry / Length_Correction_Factor
+                            XSPR.PassiveSpringsA(layer).e50(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).e50 / 100.0
+                            XSPR.PassiveSpringsA(layer).k(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).kReese / Length_Correction_Factor * Length_Correction_Factor_Ep
                             XSPR.PassiveSpringsA(layer).OCR(1) = SRD.Layers(NR).OCR
                             XSPR.PassiveSpringsA(layer).Ko(i) = SRD.Layers(NR).Ko
 
-                            XSPR.PassiveSpringsB(layer).SoilIndex(i) = SRD.Layers(NR).a
+                            XSPR.PassiveSpringsB(layer).SoilIndex(i) = SRD.Layers(NR).SoilTypeIndex
                             ' PassiveSpringsB takes f, g, e50, k and Ko from ActiveSpringsA as
                             ' filled in the first pass, so the active pass must run before this
                             ' one.
@@ -428,13 +428,13 @@ Partial Module SoilSpringSetup
                             XSPR.PassiveSpringsB(layer).OCR(1) = SRD.Layers(NR).OCR
                             XSPR.PassiveSpringsB(layer).Ko(i) = XSPR.ActiveSpringsA(layer).Ko(i)
 
-                            XSPR.PressureAu(layer) = SP_User.Item(SRD.Layers(NR).a).PoissonRatio
-                            XSPR.PressureAv(layer) = SP_User.Item(SRD.Layers(NR).a).PoissonRatio
-                            XSPR.PassiveSpringsA(layer).i = SP_User.Item(SRD.Layers(NR).a).InterfaceFriction
-                            XSPR.PassiveSpringsB(layer).i = SP_User.Item(SRD.Layers(NR).a).InterfaceFriction
+                            XSPR.PressureAu(layer) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).PoissonRatio
+                            XSPR.PressureAv(layer) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).PoissonRatio
+                            XSPR.PassiveSpringsA(layer).i = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).InterfaceFriction
+                            XSPR.PassiveSpringsB(layer).i = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).InterfaceFriction
 
-                            XSPR.PassiveSpringsA(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).a).ShearStiffnessX
-                            XSPR.PassiveSpringsB(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).a).ShearStiffnessX
+                            XSPR.PassiveSpringsA(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).ShearStiffnessX
+                            XSPR.PassiveSpringsB(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).ShearStiffnessX
                         Next layer
 
                     Catch ex As Exception
@@ -455,27 +455,27 @@ Partial Module SoilSpringSetup
                         F_Su = 1.0
                         F_C = 1.0
                         F_Fr_Geogrid = 1.0
-                        C_Value = SP_User.Item(SRD.Layers(NR).a).Cohesion / Length_Correction_Factor
-                        If LD.SoilCode_Use And SP_User.Item(SRD.Layers(NR).a).UseInVariation And LD.UseMultipleCodes = 1 Then
+                        C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).Cohesion / Length_Correction_Factor
+                        If LD.SoilCode_Use And SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UseInVariation And LD.UseMultipleCodes = 1 Then
                             F_Su = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_Su
                             F_C = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_C
                             F_Fr_Geogrid = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_Fr
-                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
-                        ElseIf SP_User.Item(SRD.Layers(NR).a).UseInVariation And LD.UseMultipleCodes Then
+                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
+                        ElseIf SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UseInVariation And LD.UseMultipleCodes Then
                             F_Su = SC.Cases(1).F_Su
                             F_C = SC.Cases(1).F_C
                             F_Fr_Geogrid = SC.Cases(1).F_Fr
-                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
+                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
                         Else
-                            FR = SP_User.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0
-                            C_Value = SP_User.Item(SRD.Layers(NR).a).Cohesion / Length_Correction_Factor
+                            FR = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0
+                            C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).Cohesion / Length_Correction_Factor
                         End If
-                        If SP_User.Item(SRD.Layers(NR).a).SoilType <> 0 Then
+                        If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).SoilType <> 0 Then
                             XSPR.PassiveSpringsB(layer).nqq(i) = True
                         Else
-                            XSPR.PassiveSpringsB(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).a).IsUndrained
+                            XSPR.PassiveSpringsB(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained
                         End If
-                        If SP_User.Item(SRD.Layers(NR).a).SoilType = 0 Then
+                        If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).SoilType = 0 Then
                             XSPR.PassiveSpringsB(layer).SoilType(i) = 0
                             Select Case LD.UndrainedAnalysis
                                 Case Is = 0
@@ -483,18 +483,18 @@ Partial Module SoilSpringSetup
 
                                 Case Is = 1
                                     FR = 0.0
-                                    C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                    C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
 
                                 Case Is = 2
 
-                                    If SP_User.Item(SRD.Layers(NR).a).IsUndrained Then
-                                        C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                    If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained Then
+                                        C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
                                         FR = 0.0
                                     End If
 
                                 Case Is = 3
-                                    FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FRu * Math.PI / 180.0) / F_Su)
-                                    C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                    FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FRu * Math.PI / 180.0) / F_Su)
+                                    C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
 
                             End Select
                         Else
@@ -503,15 +503,15 @@ Partial Module SoilSpringSetup
                         End If
                         XSPR.PassiveSpringsB(layer).e(j) = FR
                         XSPR.PassiveSpringsB(layer).c(j) = C_Value
-                        XSPR.PassiveSpringsB(layer).SoilIndex(i) = SRD.Layers(NR).a
-                        XSPR.PassiveSpringsB(layer).f(i) = SP_User.Item(SRD.Layers(NR).a).UnitWeightTotal / Length_Correction_Factor
-                        XSPR.PassiveSpringsB(layer).g(i) = SP_User.Item(SRD.Layers(NR).a).UnitWeightDry / Length_Correction_Factor
-                        XSPR.PassiveSpringsB(layer).e50(i) = SP_User.Item(SRD.Layers(NR).a).e50 / 100.0
-                        XSPR.PassiveSpringsB(layer).k(i) = SP_User.Item(SRD.Layers(NR).a).kReese / Length_Correction_Factor * Length_Correction_Factor_Ep
+                        XSPR.PassiveSpringsB(layer).SoilIndex(i) = SRD.Layers(NR).SoilTypeIndex
+                        XSPR.PassiveSpringsB(layer).f(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UnitWeightTotal / Length_Correction_Factor
+                        XSPR.PassiveSpringsB(layer).g(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UnitWeightDry / Length_Correction_Factor
+                        XSPR.PassiveSpringsB(layer).e50(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).e50 / 100.0
+                        XSPR.PassiveSpringsB(layer).k(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).kReese / Length_Correction_Factor * Length_Correction_Factor_Ep
                         XSPR.PassiveSpringsB(layer).OCR(1) = SRD.Layers(NR).OCR
                         XSPR.PassiveSpringsB(layer).Ko(i) = SRD.Layers(NR).Ko
-                        XSPR.PassiveSpringsB(layer).i = SP_User.Item(SRD.Layers(NR).a).InterfaceFriction
-                        XSPR.PassiveSpringsB(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).a).ShearStiffnessX
+                        XSPR.PassiveSpringsB(layer).i = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).InterfaceFriction
+                        XSPR.PassiveSpringsB(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).ShearStiffnessX
 
 
                     Next layer
@@ -529,27 +529,27 @@ Partial Module SoilSpringSetup
                         F_Su = 1.0
                         F_C = 1.0
                         F_Fr_Geogrid = 1.0
-                        C_Value = SP_User.Item(SRD.Layers(NR).a).Cohesion / Length_Correction_Factor
-                        If LD.SoilCode_Use And SP_User.Item(SRD.Layers(NR).a).UseInVariation And LD.UseMultipleCodes = 1 Then
+                        C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).Cohesion / Length_Correction_Factor
+                        If LD.SoilCode_Use And SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UseInVariation And LD.UseMultipleCodes = 1 Then
                             F_Su = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_Su
                             F_C = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_C
                             F_Fr_Geogrid = SoilCodeDefaults.Columns(LD.SoilCode_Index).Cases(LD.SoilCode_Case).F_Fr
-                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
-                        ElseIf SP_User.Item(SRD.Layers(NR).a).UseInVariation And LD.UseMultipleCodes Then
+                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
+                        ElseIf SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UseInVariation And LD.UseMultipleCodes Then
                             F_Su = SC.Cases(1).F_Su
                             F_C = SC.Cases(1).F_C
                             F_Fr_Geogrid = SC.Cases(1).F_Fr
-                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
+                            FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0) / F_Fr_Geogrid)
                         Else
-                            FR = SP_User.Item(SRD.Layers(NR).a).FrictionAngle * Math.PI / 180.0
-                            C_Value = SP_User.Item(SRD.Layers(NR).a).Cohesion / Length_Correction_Factor
+                            FR = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).FrictionAngle * Math.PI / 180.0
+                            C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).Cohesion / Length_Correction_Factor
                         End If
-                        If SP_User.Item(SRD.Layers(NR).a).SoilType <> 0 Then
+                        If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).SoilType <> 0 Then
                             XSPR.PassiveSpringsA(layer).nqq(i) = True
                         Else
-                            XSPR.PassiveSpringsA(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).a).IsUndrained
+                            XSPR.PassiveSpringsA(layer).nqq(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained
                         End If
-                        If SP_User.Item(SRD.Layers(NR).a).SoilType = 0 Then
+                        If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).SoilType = 0 Then
                             XSPR.PassiveSpringsA(layer).SoilType(i) = 0
 
                             Select Case LD.UndrainedAnalysis
@@ -558,18 +558,18 @@ Partial Module SoilSpringSetup
 
                                 Case Is = 1
                                     FR = 0.0
-                                    C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                    C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
 
                                 Case Is = 2
-                                    If SP_User.Item(SRD.Layers(NR).a).IsUndrained Then
-                                        C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                    If SP_User.Item(SRD.Layers(NR).SoilTypeIndex).IsUndrained Then
+                                        C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
                                         FR = 0.0
                                     End If
 
                                 Case Is = 3
 
-                                    FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).a).FRu * Math.PI / 180.0) / F_Su)
-                                    C_Value = SP_User.Item(SRD.Layers(NR).a).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
+                                    FR = Math.Atan(Math.Tan(SP_Reference.Item(SRD.Layers(NR).SoilTypeIndex).FRu * Math.PI / 180.0) / F_Su)
+                                    C_Value = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UndrainedShearStrength / (Length_Correction_Factor * F_Su)
 
                             End Select
                         Else
@@ -578,15 +578,15 @@ Partial Module SoilSpringSetup
                         End If
                         XSPR.PassiveSpringsA(layer).e(j) = FR
                         XSPR.PassiveSpringsA(layer).c(j) = C_Value
-                        XSPR.PassiveSpringsA(layer).SoilIndex(i) = SRD.Layers(NR).a
-                        XSPR.PassiveSpringsA(layer).f(i) = SP_User.Item(SRD.Layers(NR).a).UnitWeightTotal / Length_Correction_Factor
-                        XSPR.PassiveSpringsA(layer).g(i) = SP_User.Item(SRD.Layers(NR).a).UnitWeightDry / Length_Correction_Factor
-                        XSPR.PassiveSpringsA(layer).e50(i) = SP_User.Item(SRD.Layers(NR).a).e50 / 100.0
-                        XSPR.PassiveSpringsA(layer).k(i) = SP_User.Item(SRD.Layers(NR).a).kReese / Length_Correction_Factor * Length_Correction_Factor_Ep
+                        XSPR.PassiveSpringsA(layer).SoilIndex(i) = SRD.Layers(NR).SoilTypeIndex
+                        XSPR.PassiveSpringsA(layer).f(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UnitWeightTotal / Length_Correction_Factor
+                        XSPR.PassiveSpringsA(layer).g(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).UnitWeightDry / Length_Correction_Factor
+                        XSPR.PassiveSpringsA(layer).e50(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).e50 / 100.0
+                        XSPR.PassiveSpringsA(layer).k(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).kReese / Length_Correction_Factor * Length_Correction_Factor_Ep
                         XSPR.PassiveSpringsA(layer).OCR(1) = SRD.Layers(NR).OCR
                         XSPR.PassiveSpringsA(layer).Ko(i) = SRD.Layers(NR).Ko
-                        XSPR.PassiveSpringsA(layer).i = SP_User.Item(SRD.Layers(NR).a).InterfaceFriction
-                        XSPR.PassiveSpringsA(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).a).ShearStiffnessX
+                        XSPR.PassiveSpringsA(layer).i = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).InterfaceFriction
+                        XSPR.PassiveSpringsA(layer).Kx(i) = SP_User.Item(SRD.Layers(NR).SoilTypeIndex).ShearStiffnessX
                     Next layer
             End Select
 

@@ -65,10 +65,10 @@ Partial Module SoilSpringSetup
 
                 For layerIndex = 0 To lastBoundary
                     If boringLayer < 0 Then
-                        soilIndex = baseBoring.Layers(0).a
+                        soilIndex = baseBoring.Layers(0).SoilTypeIndex
                         boringLayer = 0
                     Else
-                        soilIndex = boring.Layers(boringLayer).a
+                        soilIndex = boring.Layers(boringLayer).SoilTypeIndex
                     End If
                     If soilParams(soilIndex).SoilType = 0 Then results.ActiveSpringsB(nodeIndex).nqq(layerIndex) = soilParams(soilIndex).IsUndrained
                     results.ActiveSpringsB(nodeIndex).SoilIndex(layerIndex) = soilIndex
@@ -151,9 +151,9 @@ Partial Module SoilSpringSetup
                 If boringLayer < 0 Then boringLayer = 0
                 For layerIndex = 0 To lastBoundary
                     If boringLayer < 0 Then
-                        soilIndex = baseBoring.Layers(0).a
+                        soilIndex = baseBoring.Layers(0).SoilTypeIndex
                     Else
-                        soilIndex = boring.Layers(boringLayer).a
+                        soilIndex = boring.Layers(boringLayer).SoilTypeIndex
                     End If
 
                     results.ActiveSpringsA(nodeIndex).SoilIndex(layerIndex) = soilIndex
@@ -255,12 +255,12 @@ Partial Module SoilSpringSetup
                 If boringLayer < 0 Then boringLayer = 0
                 For layerIndex = 0 To lastBoundary
                     If soilIndex < 0 Then
-                        soilIndex = baseBoring.Layers(0).a
+                        soilIndex = baseBoring.Layers(0).SoilTypeIndex
                     Else
-                        soilIndex = boring.Layers(boringLayer).a
+                        soilIndex = boring.Layers(boringLayer).SoilTypeIndex
                     End If
                     If soilIndex < 0 Then
-                        soilIndex = baseBoring.Layers(0).a
+                        soilIndex = baseBoring.Layers(0).SoilTypeIndex
                     End If
                     'this sorts out the type of springs used UV or IKV as this is the only difference
                     If soilParams(soilIndex).SoilType = 0 Then
@@ -356,9 +356,9 @@ Partial Module SoilSpringSetup
                 If boringLayer < 0 Then boringLayer = 0
                 For layerIndex = 0 To lastBoundary
                     If soilIndex < 0 Then
-                        soilIndex = baseBoring.Layers(0).a
+                        soilIndex = baseBoring.Layers(0).SoilTypeIndex
                     Else
-                        soilIndex = boring.Layers(boringLayer).a
+                        soilIndex = boring.Layers(boringLayer).SoilTypeIndex
                     End If
                     results.PassiveSpringsA(nodeIndex).SoilIndex(layerIndex) = soilIndex
                     results.PassiveSpringsA(nodeIndex).d(layerIndex) = boringLayer

@@ -112,9 +112,9 @@ Partial Module SoilSpringSetup
                     If Not (wl.RES.EL(i) > elx And watit = False) Then
                         For j As Integer = 2 To esta.Nlayers
                             If wl.RES.EL(i) = esta.Layers(j).EL Then
-                                If mat(esta.Layers(j).a).SoilType = 1 Then
-                                    wl.ActiveSpringsB(i).R(stage) = Math.Max(wl.ActiveSpringsB(i).R(stage), mat(esta.Layers(j).a).MinSh)
-                                    Dim tk = wl.AtRestV(i, stage) * mat(esta.Layers(j).a).MinK
+                                If mat(esta.Layers(j).SoilTypeIndex).SoilType = 1 Then
+                                    wl.ActiveSpringsB(i).R(stage) = Math.Max(wl.ActiveSpringsB(i).R(stage), mat(esta.Layers(j).SoilTypeIndex).MinSh)
+                                    Dim tk = wl.AtRestV(i, stage) * mat(esta.Layers(j).SoilTypeIndex).MinK
                                     wl.ActiveSpringsB(i).R(stage) = Math.Max(wl.ActiveSpringsB(i).R(stage), tk)
                                     If nMATidx <> wl.ActiveSpringsB(i).SoilIndex(stage) Then
                                         msg &= msg2 & "<b>MIN(ShMIN=</b>" & Math.Round(mat(wl.ActiveSpringsB(i).SoilIndex(stage)).MinSh, 3) & vv.Grade & vbNewLine
@@ -248,9 +248,9 @@ Partial Module SoilSpringSetup
                     If Not (wl.RES.EL(i) > elx And watit = False) Then
                         For j As Integer = 2 To esta.Nlayers
                             If wl.RES.EL(i) = esta.Layers(j).EL Then
-                                If mat(esta.Layers(j).a).SoilType = 1 Then
-                                    wl.PassiveSpringsB(i).R(stage) = Math.Max(wl.PassiveSpringsB(i).R(stage), mat(esta.Layers(j).a).MinSh)
-                                    Dim tk = wl.ResultsRa(i, stage) * mat(esta.Layers(j).a).MinK
+                                If mat(esta.Layers(j).SoilTypeIndex).SoilType = 1 Then
+                                    wl.PassiveSpringsB(i).R(stage) = Math.Max(wl.PassiveSpringsB(i).R(stage), mat(esta.Layers(j).SoilTypeIndex).MinSh)
+                                    Dim tk = wl.ResultsRa(i, stage) * mat(esta.Layers(j).SoilTypeIndex).MinK
                                     wl.PassiveSpringsB(i).R(stage) = Math.Max(wl.PassiveSpringsB(i).R(stage), tk)
                                     If nMATidx <> wl.PassiveSpringsB(i).SoilIndex(stage) Then
                                         msg &= msg2 & "<b>MIN(ShMIN=</b>" & Math.Round(mat(wl.PassiveSpringsB(i).SoilIndex(stage)).MinSh, 3) & vv.Grade & vbNewLine

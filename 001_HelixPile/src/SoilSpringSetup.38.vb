@@ -47,10 +47,10 @@ Partial Friend Module SoilSpringSetup
                 ' In that case the top layer of BoringLayerLine supplies the soil, and LayerIndex
                 ' is reset so the Ko read on SpringLines uses that same index.
                 If LayerIndex < BinaryResources.GetInt(1) Then
-                    SoilIndex = BoringLayerLine.Layers(BinaryResources.GetInt(0)).SoilIndex
+                    SoilIndex = BoringLayerLine.Layers(BinaryResources.GetInt(0)).SoilTypeIndex
                     LayerIndex = BinaryResources.GetInt(0)
                 Else
-                    SoilIndex = SpringLines.Layers(LayerIndex).SoilIndex
+                    SoilIndex = SpringLines.Layers(LayerIndex).SoilTypeIndex
                 End If
                 ' On the B side, Undrained is written only for this soil type, and other types
                 ' keep the value they already held. The A-side passes set it explicitly for every
@@ -158,9 +158,9 @@ Partial Friend Module SoilSpringSetup
             If LayerIndex < BinaryResources.GetInt(1) Then LayerIndex = BinaryResources.GetInt(0)
             For N = BinaryResources.GetInt(1) To NList Step BinaryResources.GetInt(0)
                 If LayerIndex < BinaryResources.GetInt(1) Then
-                    SoilIndex = BoringLayerLine.Layers(BinaryResources.GetInt(0)).SoilIndex
+                    SoilIndex = BoringLayerLine.Layers(BinaryResources.GetInt(0)).SoilTypeIndex
                 Else
-                    SoilIndex = SpringLines.Layers(LayerIndex).SoilIndex
+                    SoilIndex = SpringLines.Layers(LayerIndex).SoilTypeIndex
                 End If
                 Solver.ActiveSpringsA(JL).SoilIndex(N) = SoilIndex
                 Solver.ActiveSpringsA(JL).LayerIndex(N) = LayerIndex '  layer id number... simply to avoid again looking this up which takes a long time in loops.
@@ -243,13 +243,13 @@ Partial Friend Module SoilSpringSetup
             If LayerIndex < BinaryResources.GetInt(1) Then LayerIndex = BinaryResources.GetInt(0)
             For N = BinaryResources.GetInt(1) To NList Step BinaryResources.GetInt(0)
                 If SoilIndex < BinaryResources.GetInt(1) Then
-                    SoilIndex = BoringLayerLine.Layers(BinaryResources.GetInt(0)).SoilIndex
+                    SoilIndex = BoringLayerLine.Layers(BinaryResources.GetInt(0)).SoilTypeIndex
                 Else
-                    SoilIndex = SpringLines.Layers(LayerIndex).SoilIndex
+                    SoilIndex = SpringLines.Layers(LayerIndex).SoilTypeIndex
                 End If
                 ' A second check catches a layer whose own SoilIndex is below range and falls back
                 ' to the top layer of BoringLayerLine.
-                If SoilIndex < BinaryResources.GetInt(1) Then SoilIndex = BoringLayerLine.Layers(BinaryResources.GetInt(0)).SoilIndex
+                If SoilIndex < BinaryResources.GetInt(1) Then SoilIndex = BoringLayerLine.Layers(BinaryResources.GetInt(0)).SoilTypeIndex
                 If PropertyArray(SoilIndex).SoilType = BinaryResources.GetInt(0) Then
                     Solver.PassiveSpringsB(JL).Undrained(N) = PropertyArray(SoilIndex).IsUndrained
                 End If
@@ -321,9 +321,9 @@ Partial Friend Module SoilSpringSetup
             If LayerIndex < BinaryResources.GetInt(1) Then LayerIndex = BinaryResources.GetInt(0)
             For N = BinaryResources.GetInt(1) To NList Step BinaryResources.GetInt(0)
                 If SoilIndex < BinaryResources.GetInt(1) Then
-                    SoilIndex = BoringLayerLine.Layers(BinaryResources.GetInt(0)).SoilIndex
+                    SoilIndex = BoringLayerLine.Layers(BinaryResources.GetInt(0)).SoilTypeIndex
                 Else
-                    SoilIndex = SpringLines.Layers(LayerIndex).SoilIndex
+                    SoilIndex = SpringLines.Layers(LayerIndex).SoilTypeIndex
                 End If
                 Solver.PassiveSpringsA(JL).SoilIndex(N) = SoilIndex
                 Solver.PassiveSpringsA(JL).LayerIndex(N) = LayerIndex '  layer id number... simply to avoid again looking this up which takes a long time in loops.

@@ -232,24 +232,24 @@ Partial Module SoilSpringSetup
         If n = 1 Then
             Try
                 For i1 = 0 To SupportSystem.NodeCount
-                    SupportSystem.ActiveSpringsA(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilIndex
-                    SupportSystem.ActiveSpringsB(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilIndex
+                    SupportSystem.ActiveSpringsA(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilTypeIndex
+                    SupportSystem.ActiveSpringsB(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilTypeIndex
                     SupportSystem.ActiveSpringsA(i1).LayerIds(ActiveIndexes) = 1
                     SupportSystem.ActiveSpringsB(i1).LayerIds(ActiveIndexes) = 1
 
-                    If Not SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).SoilType = 1 Then
+                    If Not SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).SoilType = 1 Then
                         SupportSystem.ActiveSpringsA(i1).IsDrained(ActiveIndexes) = False
                         SupportSystem.ActiveSpringsB(i1).IsDrained(ActiveIndexes) = False
                     Else
-                        SupportSystem.ActiveSpringsA(i1).IsDrained(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).IsUndrained
-                        SupportSystem.ActiveSpringsB(i1).IsDrained(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).IsUndrained
+                        SupportSystem.ActiveSpringsA(i1).IsDrained(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).IsUndrained
+                        SupportSystem.ActiveSpringsB(i1).IsDrained(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).IsUndrained
                     End If
 
                     Dim F_Su As Double = 1
                     Dim F_C As Double = 1
                     Dim F_Fr As Double = 1
 
-                    Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).Cohesion / Bo
+                    Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).Cohesion / Bo
 
                     ' Factors come from one of three places. The stage's single code case is used
                     ' when codes are on, multiple codes are off and the soil takes part in
@@ -257,7 +257,7 @@ Partial Module SoilSpringSetup
                     ' Otherwise all factors stay 1 and the friction angle comes unfactored from
                     ' SoilProperties. The factored branches read friction from StructuralSoilGroup
                     ' instead.
-                    If ActiveBorings(ActiveIndexes).SoilCode_Use And SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UseInVariation And ActiveBorings(ActiveIndexes).UseMultipleCodes = False Then
+                    If ActiveBorings(ActiveIndexes).SoilCode_Use And SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UseInVariation And ActiveBorings(ActiveIndexes).UseMultipleCodes = False Then
                         F_Su = SoilCodeDefaults.Columns(ActiveBorings(ActiveIndexes).SoilCode_Index).Cases(ActiveBorings(ActiveIndexes).SoilCode_Case).F_Su
                         F_C = SoilCodeDefaults.Columns(ActiveBorings(ActiveIndexes).SoilCode_Index).Cases(ActiveBorings(ActiveIndexes).SoilCode_Case).F_C
                         F_Fr = SoilCodeDefaults.Columns(ActiveBorings(ActiveIndexes).SoilCode_Index).Cases(ActiveBorings(ActiveIndexes).SoilCode_Case).F_Fr
@@ -266,19 +266,19 @@ Partial Module SoilSpringSetup
                         ' radians before Math.Tan. For example, phi 30 degrees with F_Fr 1.25
                         ' gives tan 0.577 / 1.25 = 0.462, which is about 24.8 degrees. F_Fr 1
                         ' leaves the angle unchanged.
-                        FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Fr)
-                    ElseIf SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UseInVariation And ActiveBorings(ActiveIndexes).UseMultipleCodes Then
+                        FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilTypeIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Fr)
+                    ElseIf SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UseInVariation And ActiveBorings(ActiveIndexes).UseMultipleCodes Then
                         F_Su = CorrelationSet.Cases(0).F_Su
                         F_C = CorrelationSet.Cases(0).F_C
                         F_Fr = CorrelationSet.Cases(0).F_Fr
 
-                        FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Fr)
+                        FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilTypeIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Fr)
                     Else
-                        FR = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180
-                        Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).Cohesion / Bo
+                        FR = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180
+                        Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).Cohesion / Bo
                     End If
 
-                    If SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).SoilType = 1 Then 'Undrained Clay
+                    If SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).SoilType = 1 Then 'Undrained Clay
                         SupportSystem.ActiveSpringsA(i1).SoilType(ActiveIndexes) = 1
                         SupportSystem.ActiveSpringsB(i1).SoilType(ActiveIndexes) = 1
 
@@ -294,19 +294,19 @@ Partial Module SoilSpringSetup
                             Case 1
                                 FR = NumericsDefinitions.PIO4
                                 ' For example, Su 50 with Bo 1 and F_Su 1.4 gives 50 / 1.4 = 35.7.
-                                Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UndrainedShearStrength / (Bo * F_Su)
+                                Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UndrainedShearStrength / (Bo * F_Su)
                                 ComputeSuAtRankine = True
 
                             Case 2
-                                If SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).IsUndrained Then
-                                    Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UndrainedShearStrength / (Bo * F_Su)
+                                If SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).IsUndrained Then
+                                    Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UndrainedShearStrength / (Bo * F_Su)
                                     FR = NumericsDefinitions.PIO4
                                     ComputeSuAtRankine = True
                                 End If
 
                             Case 3
-                                FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilIndex).FRu * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Su)
-                                Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UndrainedShearStrength / (F_Su * Bo)
+                                FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilTypeIndex).FRu * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Su)
+                                Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UndrainedShearStrength / (F_Su * Bo)
                         End Select
 
                     Else
@@ -316,11 +316,11 @@ Partial Module SoilSpringSetup
 
                     ' The rock model receives FR and Coeff_c after code factoring and before they
                     ' are stored on the springs.
-                    If SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).SoilType = 16 AndAlso SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).RockStrengthModel > 0 Then
-                        RockShearModels.ShearStrength.SetFrictionAndCohesion(SoilProperties(BoringSPT.Layers(NSoil).SoilIndex), SupportSystem.AtRestV(i1, ActiveIndexes), F_Su, FR, Coeff_c)
+                    If SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).SoilType = 16 AndAlso SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).RockStrengthModel > 0 Then
+                        RockShearModels.ShearStrength.SetFrictionAndCohesion(SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex), SupportSystem.AtRestV(i1, ActiveIndexes), F_Su, FR, Coeff_c)
                     End If
 
-                    SupportSystem.ActiveSpringsA(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilIndex
+                    SupportSystem.ActiveSpringsA(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilTypeIndex
                     ' VoidRatio receives the factored friction angle FR and Cohesion the factored
                     ' cohesion. FrictionAngle receives the total unit weight divided by Bo, and
                     ' UnitWeight the dry unit weight.
@@ -329,12 +329,12 @@ Partial Module SoilSpringSetup
 
                     SupportSystem.ActiveSpringsB(i1).VoidRatio(ActiveIndexes) = FR
                     SupportSystem.ActiveSpringsB(i1).Cohesion(ActiveIndexes) = Coeff_c
-                    SupportSystem.ActiveSpringsB(i1).Bond(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).BondConcreteWalls
-                    SupportSystem.ActiveSpringsA(i1).Bond(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).BondConcreteWalls
-                    SupportSystem.ActiveSpringsA(i1).FrictionAngle(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UnitWeightTotal / Bo
-                    SupportSystem.ActiveSpringsA(i1).UnitWeight(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UnitWeightDry / Bo
-                    SupportSystem.ActiveSpringsA(i1).e50(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).e50 / BinaryResources.GetDouble(88)
-                    SupportSystem.ActiveSpringsA(i1).Stiffness(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).kReese / Bo * n2
+                    SupportSystem.ActiveSpringsB(i1).Bond(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).BondConcreteWalls
+                    SupportSystem.ActiveSpringsA(i1).Bond(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).BondConcreteWalls
+                    SupportSystem.ActiveSpringsA(i1).FrictionAngle(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UnitWeightTotal / Bo
+                    SupportSystem.ActiveSpringsA(i1).UnitWeight(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UnitWeightDry / Bo
+                    SupportSystem.ActiveSpringsA(i1).e50(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                    SupportSystem.ActiveSpringsA(i1).Stiffness(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).kReese / Bo * n2
 
                     ' OCR is stored at index 0 whatever the stage, so each stage's call overwrites
                     ' the previous value.
@@ -344,10 +344,10 @@ Partial Module SoilSpringSetup
                     If c1 Then
                         ' Runs after the base values are written so the Su profile result takes
                         ' their place. It must stay below them.
-                        If ComputeSuAtRankine Then Call UnitConversions.AdjustForSoilSpringSuProfiles(SupportSystem.ActiveSpringsA(i1), SoilProperties(BoringSPT.Layers(NSoil).SoilIndex), BoringSPT.Layers(NSoil).SoilIndex, ActiveIndexes, BoringSPT, Project, SupportSystem.RES.EL(i1), SuProfiles, F_Su)
+                        If ComputeSuAtRankine Then Call UnitConversions.AdjustForSoilSpringSuProfiles(SupportSystem.ActiveSpringsA(i1), SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex), BoringSPT.Layers(NSoil).SoilTypeIndex, ActiveIndexes, BoringSPT, Project, SupportSystem.RES.EL(i1), SuProfiles, F_Su)
                     End If
 
-                    SupportSystem.ActiveSpringsB(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilIndex
+                    SupportSystem.ActiveSpringsB(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilTypeIndex
 
                     ' Assigned from A after A's values for this stage are set, so these lines must
                     ' stay below them.
@@ -358,14 +358,14 @@ Partial Module SoilSpringSetup
                     SupportSystem.ActiveSpringsB(i1).OCR(0) = BoringSPT.Layers(NSoil).OCR
                     SupportSystem.ActiveSpringsB(i1).Ko = SupportSystem.ActiveSpringsA(i1).Ko
 
-                    SupportSystem.PressureAu(i1) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).PoissonRatio
-                    SupportSystem.PressureAv(i1) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).PoissonRatio
+                    SupportSystem.PressureAu(i1) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).PoissonRatio
+                    SupportSystem.PressureAv(i1) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).PoissonRatio
 
-                    SupportSystem.ActiveSpringsA(i1).Depth = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).InterfaceFriction
-                    SupportSystem.ActiveSpringsB(i1).Depth = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).InterfaceFriction
+                    SupportSystem.ActiveSpringsA(i1).Depth = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).InterfaceFriction
+                    SupportSystem.ActiveSpringsB(i1).Depth = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).InterfaceFriction
 
-                    SupportSystem.ActiveSpringsA(i1).Kx(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).ShearStiffnessZ
-                    SupportSystem.ActiveSpringsB(i1).Kx(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).ShearStiffnessZ
+                    SupportSystem.ActiveSpringsA(i1).Kx(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).ShearStiffnessZ
+                    SupportSystem.ActiveSpringsB(i1).Kx(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).ShearStiffnessZ
 
                 Next
             Catch ex As Exception
@@ -397,38 +397,38 @@ Partial Module SoilSpringSetup
 
                 ' For soils other than type 1, B's IsDrained keeps whatever it held before. The A
                 ' pass sets it to False instead.
-                If SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).SoilType = 1 Then
-                    SupportSystem.ActiveSpringsB(i1).IsDrained(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).IsUndrained
+                If SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).SoilType = 1 Then
+                    SupportSystem.ActiveSpringsB(i1).IsDrained(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).IsUndrained
                 End If
 
-                SupportSystem.ActiveSpringsB(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilIndex
+                SupportSystem.ActiveSpringsB(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilTypeIndex
                 SupportSystem.ActiveSpringsB(i1).LayerIds(ActiveIndexes) = NSoil
 
                 Dim F_Su As Double = 1
                 Dim F_C As Double = 1
                 Dim F_Fr As Double = 1
 
-                Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).Cohesion / Bo
+                Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).Cohesion / Bo
 
-                If ActiveBorings(ActiveIndexes).SoilCode_Use And SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UseInVariation And ActiveBorings(ActiveIndexes).UseMultipleCodes = False Then
+                If ActiveBorings(ActiveIndexes).SoilCode_Use And SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UseInVariation And ActiveBorings(ActiveIndexes).UseMultipleCodes = False Then
                     F_Su = SoilCodeDefaults.Columns(ActiveBorings(ActiveIndexes).SoilCode_Index).Cases(ActiveBorings(ActiveIndexes).SoilCode_Case).F_Su
                     F_C = SoilCodeDefaults.Columns(ActiveBorings(ActiveIndexes).SoilCode_Index).Cases(ActiveBorings(ActiveIndexes).SoilCode_Case).F_C
                     F_Fr = SoilCodeDefaults.Columns(ActiveBorings(ActiveIndexes).SoilCode_Index).Cases(ActiveBorings(ActiveIndexes).SoilCode_Case).F_Fr
 
-                    FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Fr)
-                ElseIf SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UseInVariation And ActiveBorings(ActiveIndexes).UseMultipleCodes Then
+                    FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilTypeIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Fr)
+                ElseIf SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UseInVariation And ActiveBorings(ActiveIndexes).UseMultipleCodes Then
                     F_Su = CorrelationSet.Cases(0).F_Su
                     F_C = CorrelationSet.Cases(0).F_C
                     F_Fr = CorrelationSet.Cases(0).F_Fr
 
-                    FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Fr)
+                    FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilTypeIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Fr)
                 Else
-                    FR = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180
-                    Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).Cohesion / Bo
+                    FR = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180
+                    Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).Cohesion / Bo
                 End If
 
 
-                If SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).SoilType = 1 Then 'Undrained Clay
+                If SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).SoilType = 1 Then 'Undrained Clay
                     SupportSystem.ActiveSpringsB(i1).SoilType(ActiveIndexes) = 1
 
                     Select Case ActiveBorings(ActiveIndexes).UndrainedAnalysis
@@ -437,50 +437,50 @@ Partial Module SoilSpringSetup
                             Coeff_c = Coeff_c / F_C
                         Case 1
                             FR = NumericsDefinitions.PIO4
-                            Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UndrainedShearStrength / (F_Su * Bo)
+                            Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UndrainedShearStrength / (F_Su * Bo)
                             ComputeSuAtRankine_B = True
 
                         Case 2
-                            If SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).IsUndrained Then
-                                Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UndrainedShearStrength / (F_Su * Bo)
+                            If SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).IsUndrained Then
+                                Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UndrainedShearStrength / (F_Su * Bo)
                                 FR = NumericsDefinitions.PIO4
                                 ComputeSuAtRankine_B = True
                             End If
                         Case 3
-                            FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilIndex).FRu * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Su)
-                            Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UndrainedShearStrength / (F_Su * Bo)
+                            FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilTypeIndex).FRu * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Su)
+                            Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UndrainedShearStrength / (F_Su * Bo)
                     End Select
                 Else
                     Coeff_c = Coeff_c / F_C
                 End If
 
-                If SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).SoilType = 16 AndAlso SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).RockStrengthModel > 0 Then
-                    RockShearModels.ShearStrength.SetFrictionAndCohesion(SoilProperties(BoringSPT.Layers(NSoil).SoilIndex), SupportSystem.AtRestV(i1, ActiveIndexes), F_Su, FR, Coeff_c)
+                If SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).SoilType = 16 AndAlso SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).RockStrengthModel > 0 Then
+                    RockShearModels.ShearStrength.SetFrictionAndCohesion(SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex), SupportSystem.AtRestV(i1, ActiveIndexes), F_Su, FR, Coeff_c)
                 End If
 
                 ' Same storage layout as the single-layer branch: FR in VoidRatio, the factored
                 ' cohesion in Cohesion.
                 SupportSystem.ActiveSpringsB(i1).VoidRatio(ActiveIndexes) = FR
                 SupportSystem.ActiveSpringsB(i1).Cohesion(ActiveIndexes) = Coeff_c
-                SupportSystem.ActiveSpringsB(i1).Bond(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).BondConcreteWalls
-                SupportSystem.ActiveSpringsB(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilIndex
+                SupportSystem.ActiveSpringsB(i1).Bond(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).BondConcreteWalls
+                SupportSystem.ActiveSpringsB(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilTypeIndex
 
-                SupportSystem.ActiveSpringsB(i1).FrictionAngle(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UnitWeightTotal / Bo
-                SupportSystem.ActiveSpringsB(i1).UnitWeight(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UnitWeightDry / Bo
-                SupportSystem.ActiveSpringsB(i1).e50(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).e50 / BinaryResources.GetDouble(88)
-                SupportSystem.ActiveSpringsB(i1).Stiffness(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).kReese / Bo * n2
+                SupportSystem.ActiveSpringsB(i1).FrictionAngle(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UnitWeightTotal / Bo
+                SupportSystem.ActiveSpringsB(i1).UnitWeight(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UnitWeightDry / Bo
+                SupportSystem.ActiveSpringsB(i1).e50(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                SupportSystem.ActiveSpringsB(i1).Stiffness(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).kReese / Bo * n2
 
                 SupportSystem.ActiveSpringsB(i1).OCR(0) = BoringSPT.Layers(NSoil).OCR
                 SupportSystem.ActiveSpringsB(i1).Ko(ActiveIndexes) = BoringSPT.Layers(NSoil).Ko
 
-                SupportSystem.ActiveSpringsB(i1).Depth = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).InterfaceFriction
-                SupportSystem.ActiveSpringsB(i1).Kx(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).ShearStiffnessZ
+                SupportSystem.ActiveSpringsB(i1).Depth = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).InterfaceFriction
+                SupportSystem.ActiveSpringsB(i1).Kx(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).ShearStiffnessZ
 
-                SupportSystem.PressureAv(i1) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).PoissonRatio
+                SupportSystem.PressureAv(i1) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).PoissonRatio
 
                 If c1 Then
                     ' Applied after B's base values so the Su profile result takes their place.
-                    If ComputeSuAtRankine_B Then Call UnitConversions.AdjustForSoilSpringSuProfiles(SupportSystem.ActiveSpringsB(i1), SoilProperties(BoringSPT.Layers(NSoil).SoilIndex), BoringSPT.Layers(NSoil).SoilIndex, ActiveIndexes, BoringSPT, Project, SupportSystem.RES.EL(i1), SuProfiles, F_Su)
+                    If ComputeSuAtRankine_B Then Call UnitConversions.AdjustForSoilSpringSuProfiles(SupportSystem.ActiveSpringsB(i1), SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex), BoringSPT.Layers(NSoil).SoilTypeIndex, ActiveIndexes, BoringSPT, Project, SupportSystem.RES.EL(i1), SuProfiles, F_Su)
                 End If
             Next
 
@@ -502,41 +502,41 @@ Partial Module SoilSpringSetup
 
                 NSoil = Math.Min(NSoil, n)
 
-                SupportSystem.ActiveSpringsA(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilIndex
+                SupportSystem.ActiveSpringsA(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilTypeIndex
                 SupportSystem.ActiveSpringsA(i1).LayerIds(ActiveIndexes) = NSoil
 
                 ' Only type 1 soils take IsUndrained. All others are marked not drained.
-                If Not SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).SoilType = 1 Then
+                If Not SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).SoilType = 1 Then
                     SupportSystem.ActiveSpringsA(i1).IsDrained(ActiveIndexes) = False
                 Else
-                    SupportSystem.ActiveSpringsA(i1).IsDrained(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).IsUndrained
+                    SupportSystem.ActiveSpringsA(i1).IsDrained(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).IsUndrained
                 End If
 
                 Dim F_Su As Double = 1
                 Dim F_C As Double = 1
                 Dim F_Fr As Double = 1
 
-                Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).Cohesion / Bo
+                Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).Cohesion / Bo
 
-                If ActiveBorings(ActiveIndexes).SoilCode_Use And SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UseInVariation And ActiveBorings(ActiveIndexes).UseMultipleCodes = False Then
+                If ActiveBorings(ActiveIndexes).SoilCode_Use And SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UseInVariation And ActiveBorings(ActiveIndexes).UseMultipleCodes = False Then
                     F_Su = SoilCodeDefaults.Columns(ActiveBorings(ActiveIndexes).SoilCode_Index).Cases(ActiveBorings(ActiveIndexes).SoilCode_Case).F_Su
                     F_C = SoilCodeDefaults.Columns(ActiveBorings(ActiveIndexes).SoilCode_Index).Cases(ActiveBorings(ActiveIndexes).SoilCode_Case).F_C
                     F_Fr = SoilCodeDefaults.Columns(ActiveBorings(ActiveIndexes).SoilCode_Index).Cases(ActiveBorings(ActiveIndexes).SoilCode_Case).F_Fr
 
-                    FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Fr)
-                ElseIf SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UseInVariation And ActiveBorings(ActiveIndexes).UseMultipleCodes Then
+                    FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilTypeIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Fr)
+                ElseIf SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UseInVariation And ActiveBorings(ActiveIndexes).UseMultipleCodes Then
                     F_Su = CorrelationSet.Cases(0).F_Su
                     F_C = CorrelationSet.Cases(0).F_C
                     F_Fr = CorrelationSet.Cases(0).F_Fr
 
-                    FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Fr)
+                    FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilTypeIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Fr)
                 Else
-                    FR = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180
-                    Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).Cohesion / Bo
+                    FR = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).FrictionAngle * NumericsDefinitions.rad / NumericsDefinitions._180
+                    Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).Cohesion / Bo
                 End If
 
 
-                If SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).SoilType = 1 Then 'Undrained Clay
+                If SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).SoilType = 1 Then 'Undrained Clay
                     SupportSystem.ActiveSpringsA(i1).SoilType(ActiveIndexes) = 1
 
                     Select Case ActiveBorings(ActiveIndexes).UndrainedAnalysis
@@ -545,47 +545,47 @@ Partial Module SoilSpringSetup
                             Coeff_c = Coeff_c / F_C
                         Case 1
                             FR = NumericsDefinitions.PIO4
-                            Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UndrainedShearStrength / (Bo * F_Su)
+                            Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UndrainedShearStrength / (Bo * F_Su)
                             ComputeSuAtRankine_A = True
 
                         Case 2
-                            If SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).IsUndrained Then
-                                Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UndrainedShearStrength / (Bo * F_Su)
+                            If SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).IsUndrained Then
+                                Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UndrainedShearStrength / (Bo * F_Su)
                                 FR = NumericsDefinitions.PIO4
                                 ComputeSuAtRankine_A = True
                             End If
                         Case 3
-                            FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilIndex).FRu * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Su)
-                            Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UndrainedShearStrength / (F_Su * Bo)
+                            FR = Math.Atan(Math.Tan(StructuralSoilGroup(BoringSPT.Layers(NSoil).SoilTypeIndex).FRu * NumericsDefinitions.rad / NumericsDefinitions._180) / F_Su)
+                            Coeff_c = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UndrainedShearStrength / (F_Su * Bo)
                     End Select
 
                 Else
                     Coeff_c = Coeff_c / F_C
                 End If
 
-                If SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).SoilType = 16 AndAlso SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).RockStrengthModel > 0 Then
-                    RockShearModels.ShearStrength.SetFrictionAndCohesion(SoilProperties(BoringSPT.Layers(NSoil).SoilIndex), SupportSystem.AtRestV(i1, ActiveIndexes), F_Su, FR, Coeff_c)
+                If SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).SoilType = 16 AndAlso SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).RockStrengthModel > 0 Then
+                    RockShearModels.ShearStrength.SetFrictionAndCohesion(SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex), SupportSystem.AtRestV(i1, ActiveIndexes), F_Su, FR, Coeff_c)
                 End If
                 SupportSystem.ActiveSpringsA(i1).VoidRatio(ActiveIndexes) = FR
                 SupportSystem.ActiveSpringsA(i1).Cohesion(ActiveIndexes) = Coeff_c
 
-                SupportSystem.ActiveSpringsA(i1).Bond(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).BondConcreteWalls
-                SupportSystem.ActiveSpringsA(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilIndex
+                SupportSystem.ActiveSpringsA(i1).Bond(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).BondConcreteWalls
+                SupportSystem.ActiveSpringsA(i1).SoilIndex(ActiveIndexes) = BoringSPT.Layers(NSoil).SoilTypeIndex
 
-                SupportSystem.ActiveSpringsA(i1).FrictionAngle(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UnitWeightTotal / Bo
-                SupportSystem.ActiveSpringsA(i1).UnitWeight(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).UnitWeightDry / Bo
-                SupportSystem.ActiveSpringsA(i1).e50(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).e50 / BinaryResources.GetDouble(88)
-                SupportSystem.ActiveSpringsA(i1).Stiffness(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).kReese / Bo * n2
+                SupportSystem.ActiveSpringsA(i1).FrictionAngle(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UnitWeightTotal / Bo
+                SupportSystem.ActiveSpringsA(i1).UnitWeight(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).UnitWeightDry / Bo
+                SupportSystem.ActiveSpringsA(i1).e50(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                SupportSystem.ActiveSpringsA(i1).Stiffness(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).kReese / Bo * n2
 
                 SupportSystem.ActiveSpringsA(i1).OCR(0) = BoringSPT.Layers(NSoil).OCR
                 SupportSystem.ActiveSpringsA(i1).Ko(ActiveIndexes) = BoringSPT.Layers(NSoil).Ko
 
-                SupportSystem.ActiveSpringsA(i1).Depth = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).InterfaceFriction
-                SupportSystem.ActiveSpringsA(i1).Kx(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilIndex).ShearStiffnessZ
+                SupportSystem.ActiveSpringsA(i1).Depth = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).InterfaceFriction
+                SupportSystem.ActiveSpringsA(i1).Kx(ActiveIndexes) = SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex).ShearStiffnessZ
 
                 If c1 Then
                     ' Applied after A's base values so the Su profile result takes their place.
-                    If ComputeSuAtRankine_A Then Call UnitConversions.AdjustForSoilSpringSuProfiles(SupportSystem.ActiveSpringsA(i1), SoilProperties(BoringSPT.Layers(NSoil).SoilIndex), BoringSPT.Layers(NSoil).SoilIndex, ActiveIndexes, BoringSPT, Project, SupportSystem.RES.EL(i1), SuProfiles, F_Su)
+                    If ComputeSuAtRankine_A Then Call UnitConversions.AdjustForSoilSpringSuProfiles(SupportSystem.ActiveSpringsA(i1), SoilProperties(BoringSPT.Layers(NSoil).SoilTypeIndex), BoringSPT.Layers(NSoil).SoilTypeIndex, ActiveIndexes, BoringSPT, Project, SupportSystem.RES.EL(i1), SuProfiles, F_Su)
                 End If
             Next
         End If

@@ -36,16 +36,16 @@ Partial Module SoilSpringSetup
                     ' lay never changes in this branch, so every node on both sides gets the same
                     ' layer.
                     For Ii = BinaryResources.GetInt(1) To soildata.NodeCount()
-                        soildata.PassiveSpringsA(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilIndex
-                        soildata.PassiveSpringsB(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilIndex
+                        soildata.PassiveSpringsA(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilTypeIndex
+                        soildata.PassiveSpringsB(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilTypeIndex
                         soildata.PassiveSpringsA(Ii).LayerIds(iwal) = BinaryResources.GetInt(0)
                         soildata.PassiveSpringsB(Ii).LayerIds(iwal) = BinaryResources.GetInt(0)
-                        If soilsprop(boring.Layers(lay).SoilIndex).SoilType <> BinaryResources.GetInt(0) Then
+                        If soilsprop(boring.Layers(lay).SoilTypeIndex).SoilType <> BinaryResources.GetInt(0) Then
                             soildata.PassiveSpringsA(Ii).IsDrained(iwal) = BinaryResources.GetInt(1) <> 0
                             soildata.PassiveSpringsB(Ii).IsDrained(iwal) = BinaryResources.GetInt(1) <> 0
                         Else
-                            soildata.PassiveSpringsA(Ii).IsDrained(iwal) = soilsprop(boring.Layers(lay).SoilIndex).IsUndrained
-                            soildata.PassiveSpringsB(Ii).IsDrained(iwal) = soilsprop(boring.Layers(lay).SoilIndex).IsUndrained
+                            soildata.PassiveSpringsA(Ii).IsDrained(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).IsUndrained
+                            soildata.PassiveSpringsB(Ii).IsDrained(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).IsUndrained
                         End If
                         ' The factors are reset for each node, so a layer without code variation
                         ' never inherits the factors of a previous node.
@@ -55,13 +55,13 @@ Partial Module SoilSpringSetup
                         ' Cu_sp is rebuilt for each node because the steps below divide it in
                         ' place. Without this reset the divisions would compound from node to
                         ' node.
-                        Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).Cohesion / kpa_To_sft
+                        Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).Cohesion / kpa_To_sft
 
                         ' Stage code factors from the default table apply only when the stage uses
                         ' soil codes, the layer takes part in variation and multiple codes are on.
                         ' If multiple codes are on without SoilCode_Use, the next branch takes the
                         ' factors from stagecodes instead.
-                        If walprop(iwal).SoilCode_Use And soilsprop(boring.Layers(lay).SoilIndex).UseInVariation And If(walprop(iwal).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
+                        If walprop(iwal).SoilCode_Use And soilsprop(boring.Layers(lay).SoilTypeIndex).UseInVariation And If(walprop(iwal).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
                             'get from stage
                             mcF_Su = SoilCodeDefaults.Columns(walprop(iwal).SoilCode_Index).Cases(walprop(iwal).SoilCode_Case).F_Su
                             ' mcF_Tanphi receives F_C and divides cohesion. Friction is reduced by
@@ -72,22 +72,22 @@ Partial Module SoilSpringSetup
                             ' Design friction is atan(tan(phi) / F_Fr). For example, 30 degrees
                             ' with F_Fr 1.25 gives tan 0.577 / 1.25 = 0.462, about 24.8 degrees,
                             ' kept in radians.
-                            phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcf_fr)
-                        ElseIf soilsprop(boring.Layers(lay).SoilIndex).UseInVariation And walprop(iwal).UseMultipleCodes Then
+                            phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcf_fr)
+                        ElseIf soilsprop(boring.Layers(lay).SoilTypeIndex).UseInVariation And walprop(iwal).UseMultipleCodes Then
                             'use stage 1 codes
                             mcF_Su = stagecodes.Cases(BinaryResources.GetInt(1)).F_Su
                             mcF_Tanphi = stagecodes.Cases(BinaryResources.GetInt(1)).F_C
                             mcf_fr = stagecodes.Cases(BinaryResources.GetInt(1)).F_Fr
-                            phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcf_fr)
+                            phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcf_fr)
                         Else
                             ' With no code variation, friction and cohesion stay unfactored, and
                             ' the factors keep their reset values.
-                            phi_sp = soilsprop(boring.Layers(lay).SoilIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)    'convert friction to radian
-                            Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).Cohesion / kpa_To_sft
+                            phi_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)    'convert friction to radian
+                            Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).Cohesion / kpa_To_sft
                         End If
 
                         'find the value of undrained strength
-                        If soilsprop(boring.Layers(lay).SoilIndex).SoilType = BinaryResources.GetInt(0) Then 'soil is non-structural fill or cohesive soil
+                        If soilsprop(boring.Layers(lay).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then 'soil is non-structural fill or cohesive soil
                             soildata.PassiveSpringsA(Ii).SoilType(iwal) = BinaryResources.GetInt(0)
                             soildata.PassiveSpringsB(Ii).SoilType(iwal) = BinaryResources.GetInt(0)
 
@@ -107,19 +107,19 @@ Partial Module SoilSpringSetup
                                     phi_sp = BinaryResources.GetDouble(8)
                                     ' Su is converted and factored in one step. For example, a
                                     ' converted Su of 70 with F_Su 1.4 gives 50.
-                                    Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).UndrainedShearStrength / (kpa_To_sft * mcF_Su)
+                                    Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).UndrainedShearStrength / (kpa_To_sft * mcF_Su)
                                     trovato = BinaryResources.GetInt(0) <> 0
                                 Case 2
-                                    If soilsprop(boring.Layers(lay).SoilIndex).IsUndrained Then
-                                        Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).UndrainedShearStrength / (kpa_To_sft * mcF_Su)
+                                    If soilsprop(boring.Layers(lay).SoilTypeIndex).IsUndrained Then
+                                        Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).UndrainedShearStrength / (kpa_To_sft * mcF_Su)
                                         phi_sp = BinaryResources.GetDouble(8)
                                         trovato = BinaryResources.GetInt(0) <> 0
                                     End If
                                 Case 3
                                     ' This case assigns no flag, so the Su profile adjustment
                                     ' never runs for it.
-                                    phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilIndex).FRu * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcF_Su)
-                                    Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).UndrainedShearStrength / (mcF_Su * kpa_To_sft)
+                                    phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilTypeIndex).FRu * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcF_Su)
+                                    Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).UndrainedShearStrength / (mcF_Su * kpa_To_sft)
                             End Select
 
                         Else
@@ -129,41 +129,41 @@ Partial Module SoilSpringSetup
                         End If
 
                         'Setup for weathered rock similar to rock but model can be m-c or Hoek-Brown.
-                        If soilsprop(boring.Layers(lay).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
-                            If soilsprop(boring.Layers(lay).SoilIndex).RockStrengthModel > BinaryResources.GetInt(1) Then
+                        If soilsprop(boring.Layers(lay).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
+                            If soilsprop(boring.Layers(lay).SoilTypeIndex).RockStrengthModel > BinaryResources.GetInt(1) Then
                                 ' This sits after the factoring, so the rock model receives
                                 ' factored phi_sp and Cu_sp and the stage column of ResultsRa. It
                                 ' sits before the stores, so the springs get phi_sp and Cu_sp as
                                 ' they stand after this call.
-                                RockShearModels.ShearStrength.SetFrictionAndCohesion(soilsprop(boring.Layers(lay).SoilIndex), soildata.ResultsRa(Ii, iwal), mcF_Su, phi_sp, Cu_sp)
+                                RockShearModels.ShearStrength.SetFrictionAndCohesion(soilsprop(boring.Layers(lay).SoilTypeIndex), soildata.ResultsRa(Ii, iwal), mcF_Su, phi_sp, Cu_sp)
                             End If
                         End If
 
-                        soildata.PassiveSpringsA(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilIndex
+                        soildata.PassiveSpringsA(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilTypeIndex
                         ' VoidRatio carries phi_sp in radians. The SPT setup later reads it back
                         ' as the friction angle.
                         soildata.PassiveSpringsB(Ii).VoidRatio(iwal) = phi_sp
                         soildata.PassiveSpringsB(Ii).Cohesion(iwal) = Cu_sp
                         soildata.PassiveSpringsA(Ii).VoidRatio(iwal) = phi_sp
                         soildata.PassiveSpringsA(Ii).Cohesion(iwal) = Cu_sp
-                        soildata.PassiveSpringsA(Ii).Bond(iwal) = soilsprop(boring.Layers(lay).SoilIndex).BondConcreteWalls
-                        soildata.PassiveSpringsB(Ii).Bond(iwal) = soilsprop(boring.Layers(lay).SoilIndex).BondConcreteWalls
+                        soildata.PassiveSpringsA(Ii).Bond(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).BondConcreteWalls
+                        soildata.PassiveSpringsB(Ii).Bond(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).BondConcreteWalls
                         ' The FrictionAngle slot receives the total unit weight divided by
                         ' kpa_To_sft, and UnitWeight receives the dry unit weight.
-                        soildata.PassiveSpringsA(Ii).FrictionAngle(iwal) = soilsprop(boring.Layers(lay).SoilIndex).UnitWeightTotal / kpa_To_sft
-                        soildata.PassiveSpringsA(Ii).UnitWeight(iwal) = soilsprop(boring.Layers(lay).SoilIndex).UnitWeightDry / kpa_To_sft
-                        soildata.PassiveSpringsA(Ii).e50(iwal) = soilsprop(boring.Layers(lay).SoilIndex).e50 / BinaryResources.GetDouble(88)
-                        soildata.PassiveSpringsA(Ii).Stiffness(iwal) = soilsprop(boring.Layers(lay).SoilIndex).kReese / kpa_To_sft * pc_over_pa_oneHalf
+                        soildata.PassiveSpringsA(Ii).FrictionAngle(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).UnitWeightTotal / kpa_To_sft
+                        soildata.PassiveSpringsA(Ii).UnitWeight(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).UnitWeightDry / kpa_To_sft
+                        soildata.PassiveSpringsA(Ii).e50(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                        soildata.PassiveSpringsA(Ii).Stiffness(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).kReese / kpa_To_sft * pc_over_pa_oneHalf
                         soildata.PassiveSpringsA(Ii).OCR(BinaryResources.GetInt(1)) = boring.Layers(lay).OCR
                         soildata.PassiveSpringsA(Ii).Ko(iwal) = boring.Layers(lay).Ko
 
                         ' In this branch only spring A goes through the Su profile adjustment.
                         If ifind Then
                             If trovato Then
-                                Call UnitConversions.AdjustForSoilSpringSuProfiles(soildata.PassiveSpringsA(Ii), soilsprop(boring.Layers(lay).SoilIndex), boring.Layers(lay).SoilIndex, iwal, boring, design, soildata.RES.EL(Ii), profiles, mcF_Su)
+                                Call UnitConversions.AdjustForSoilSpringSuProfiles(soildata.PassiveSpringsA(Ii), soilsprop(boring.Layers(lay).SoilTypeIndex), boring.Layers(lay).SoilTypeIndex, iwal, boring, design, soildata.RES.EL(Ii), profiles, mcF_Su)
                             End If
                         End If
-                        soildata.PassiveSpringsB(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilIndex
+                        soildata.PassiveSpringsB(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilTypeIndex
                         ' B copies FrictionAngle, UnitWeight, e50, Stiffness and Ko from A after
                         ' the profile call, so B takes whatever that call left in those fields of
                         ' A. B's cohesion and VoidRatio were written earlier, directly from phi_sp
@@ -175,16 +175,16 @@ Partial Module SoilSpringSetup
                         soildata.PassiveSpringsB(Ii).OCR(BinaryResources.GetInt(1)) = boring.Layers(lay).OCR
 
                         soildata.PassiveSpringsB(Ii).Ko(iwal) = soildata.PassiveSpringsA(Ii).Ko(iwal)
-                        soildata.PassiveSpringsA(Ii).Kx(iwal) = soilsprop(boring.Layers(lay).SoilIndex).ShearStiffnessZ
-                        soildata.PassiveSpringsB(Ii).Kx(iwal) = soilsprop(boring.Layers(lay).SoilIndex).ShearStiffnessZ
-                        soildata.PassiveSpringsA(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilIndex
+                        soildata.PassiveSpringsA(Ii).Kx(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).ShearStiffnessZ
+                        soildata.PassiveSpringsB(Ii).Kx(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).ShearStiffnessZ
+                        soildata.PassiveSpringsA(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilTypeIndex
 
                         ' PressureAu belongs to side A and PressureAv to side B. Both get the
                         ' layer's Poisson ratio here.
-                        soildata.PressureAu(Ii) = soilsprop(boring.Layers(lay).SoilIndex).PoissonRatio
-                        soildata.PressureAv(Ii) = soilsprop(boring.Layers(lay).SoilIndex).PoissonRatio
-                        soildata.PassiveSpringsA(Ii).Depth = soilsprop(boring.Layers(lay).SoilIndex).InterfaceFriction
-                        soildata.PassiveSpringsB(Ii).Depth = soilsprop(boring.Layers(lay).SoilIndex).InterfaceFriction
+                        soildata.PressureAu(Ii) = soilsprop(boring.Layers(lay).SoilTypeIndex).PoissonRatio
+                        soildata.PressureAv(Ii) = soilsprop(boring.Layers(lay).SoilTypeIndex).PoissonRatio
+                        soildata.PassiveSpringsA(Ii).Depth = soilsprop(boring.Layers(lay).SoilTypeIndex).InterfaceFriction
+                        soildata.PassiveSpringsB(Ii).Depth = soilsprop(boring.Layers(lay).SoilTypeIndex).InterfaceFriction
                     Next Ii
 
                 Catch ex As Exception
@@ -224,12 +224,12 @@ Partial Module SoilSpringSetup
 
                     ' In this loop IsDrained on side B is set only for the cohesive type. Other
                     ' types keep whatever IsDrained they already had.
-                    If soilsprop(boring.Layers(lay).SoilIndex).SoilType = BinaryResources.GetInt(0) Then 'soil is non-structural fill or cohesive soil
-                        soildata.PassiveSpringsB(Ii).IsDrained(iwal) = soilsprop(boring.Layers(lay).SoilIndex).IsUndrained
+                    If soilsprop(boring.Layers(lay).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then 'soil is non-structural fill or cohesive soil
+                        soildata.PassiveSpringsB(Ii).IsDrained(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).IsUndrained
 
                     End If
 
-                    soildata.PassiveSpringsB(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilIndex
+                    soildata.PassiveSpringsB(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilTypeIndex
                     soildata.PassiveSpringsB(Ii).LayerIds(iwal) = lay
                     ' The factors and cohesion are reset per node, for the same reason as in the
                     ' fixed-layer branch.
@@ -237,27 +237,27 @@ Partial Module SoilSpringSetup
                     mcF_Su = BinaryResources.GetDouble(9)
                     mcf_fr = BinaryResources.GetDouble(9)
 
-                    Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).Cohesion / kpa_To_sft
+                    Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).Cohesion / kpa_To_sft
 
-                    If walprop(iwal).SoilCode_Use And soilsprop(boring.Layers(lay).SoilIndex).UseInVariation And If(walprop(iwal).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
+                    If walprop(iwal).SoilCode_Use And soilsprop(boring.Layers(lay).SoilTypeIndex).UseInVariation And If(walprop(iwal).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
                         'get from stage
                         mcF_Su = SoilCodeDefaults.Columns(walprop(iwal).SoilCode_Index).Cases(walprop(iwal).SoilCode_Case).F_Su
                         mcF_Tanphi = SoilCodeDefaults.Columns(walprop(iwal).SoilCode_Index).Cases(walprop(iwal).SoilCode_Case).F_C
                         mcf_fr = SoilCodeDefaults.Columns(walprop(iwal).SoilCode_Index).Cases(walprop(iwal).SoilCode_Case).F_Fr
 
-                        phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcf_fr)
-                    ElseIf soilsprop(boring.Layers(lay).SoilIndex).UseInVariation And walprop(iwal).UseMultipleCodes Then
+                        phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcf_fr)
+                    ElseIf soilsprop(boring.Layers(lay).SoilTypeIndex).UseInVariation And walprop(iwal).UseMultipleCodes Then
                         'use stage 1 codes
                         mcF_Su = stagecodes.Cases(BinaryResources.GetInt(1)).F_Su
                         mcF_Tanphi = stagecodes.Cases(BinaryResources.GetInt(1)).F_C
                         mcf_fr = stagecodes.Cases(BinaryResources.GetInt(1)).F_Fr
-                        phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcf_fr)
+                        phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcf_fr)
                     Else
-                        phi_sp = soilsprop(boring.Layers(lay).SoilIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)    'convert friction to radian
-                        Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).Cohesion / kpa_To_sft
+                        phi_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)    'convert friction to radian
+                        Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).Cohesion / kpa_To_sft
                     End If
 
-                    If soilsprop(boring.Layers(lay).SoilIndex).SoilType = BinaryResources.GetInt(0) Then 'soil is non-structural fill or cohesive soil
+                    If soilsprop(boring.Layers(lay).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then 'soil is non-structural fill or cohesive soil
                         soildata.PassiveSpringsB(Ii).SoilType(iwal) = BinaryResources.GetInt(0)
                         'find the value of undrained strength
                         Select Case walprop(iwal).UndrainedAnalysis
@@ -265,50 +265,50 @@ Partial Module SoilSpringSetup
                                 Cu_sp = Cu_sp / mcF_Tanphi
                             Case 1
                                 phi_sp = BinaryResources.GetDouble(8)
-                                Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).UndrainedShearStrength / (mcF_Su * kpa_To_sft)
+                                Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).UndrainedShearStrength / (mcF_Su * kpa_To_sft)
                                 ' trovato2 gates the profile adjustment for side B only and is
                                 ' never reassigned by the other cases.
                                 trovato2 = BinaryResources.GetInt(0) <> 0
                             Case 2
-                                If soilsprop(boring.Layers(lay).SoilIndex).IsUndrained Then
-                                    Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).UndrainedShearStrength / (mcF_Su * kpa_To_sft)
+                                If soilsprop(boring.Layers(lay).SoilTypeIndex).IsUndrained Then
+                                    Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).UndrainedShearStrength / (mcF_Su * kpa_To_sft)
                                     phi_sp = BinaryResources.GetDouble(8)
                                     trovato2 = BinaryResources.GetInt(0) <> 0
                                 End If
                             Case 3
-                                phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilIndex).FRu * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcF_Su)
-                                Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).UndrainedShearStrength / (mcF_Su * kpa_To_sft)
+                                phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilTypeIndex).FRu * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcF_Su)
+                                Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).UndrainedShearStrength / (mcF_Su * kpa_To_sft)
                         End Select
                     Else
                         Cu_sp = Cu_sp / mcF_Tanphi
                     End If
 
                     'Setup for weathered rock similar to rock but model can be m-c or Hoek-Brown.
-                    If soilsprop(boring.Layers(lay).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
-                        If soilsprop(boring.Layers(lay).SoilIndex).RockStrengthModel > BinaryResources.GetInt(1) Then
-                            RockShearModels.ShearStrength.SetFrictionAndCohesion(soilsprop(boring.Layers(lay).SoilIndex), soildata.ResultsRa(Ii, iwal), mcF_Su, phi_sp, Cu_sp)
+                    If soilsprop(boring.Layers(lay).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
+                        If soilsprop(boring.Layers(lay).SoilTypeIndex).RockStrengthModel > BinaryResources.GetInt(1) Then
+                            RockShearModels.ShearStrength.SetFrictionAndCohesion(soilsprop(boring.Layers(lay).SoilTypeIndex), soildata.ResultsRa(Ii, iwal), mcF_Su, phi_sp, Cu_sp)
                         End If
                     End If
 
                     soildata.PassiveSpringsB(Ii).VoidRatio(iwal) = phi_sp
                     soildata.PassiveSpringsB(Ii).Cohesion(iwal) = Cu_sp
-                    soildata.PassiveSpringsB(Ii).Bond(iwal) = soilsprop(boring.Layers(lay).SoilIndex).BondConcreteWalls
-                    soildata.PassiveSpringsB(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilIndex
-                    soildata.PassiveSpringsB(Ii).FrictionAngle(iwal) = soilsprop(boring.Layers(lay).SoilIndex).UnitWeightTotal / kpa_To_sft
-                    soildata.PassiveSpringsB(Ii).UnitWeight(iwal) = soilsprop(boring.Layers(lay).SoilIndex).UnitWeightDry / kpa_To_sft
-                    soildata.PassiveSpringsB(Ii).e50(iwal) = soilsprop(boring.Layers(lay).SoilIndex).e50 / BinaryResources.GetDouble(88)
-                    soildata.PassiveSpringsB(Ii).Stiffness(iwal) = soilsprop(boring.Layers(lay).SoilIndex).kReese / kpa_To_sft * pc_over_pa_oneHalf
+                    soildata.PassiveSpringsB(Ii).Bond(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).BondConcreteWalls
+                    soildata.PassiveSpringsB(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilTypeIndex
+                    soildata.PassiveSpringsB(Ii).FrictionAngle(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).UnitWeightTotal / kpa_To_sft
+                    soildata.PassiveSpringsB(Ii).UnitWeight(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).UnitWeightDry / kpa_To_sft
+                    soildata.PassiveSpringsB(Ii).e50(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                    soildata.PassiveSpringsB(Ii).Stiffness(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).kReese / kpa_To_sft * pc_over_pa_oneHalf
                     soildata.PassiveSpringsB(Ii).OCR(BinaryResources.GetInt(1)) = boring.Layers(lay).OCR
                     soildata.PassiveSpringsB(Ii).Ko(iwal) = boring.Layers(lay).Ko
 
-                    soildata.PassiveSpringsB(Ii).Depth = soilsprop(boring.Layers(lay).SoilIndex).InterfaceFriction
-                    soildata.PassiveSpringsB(Ii).Kx(iwal) = soilsprop(boring.Layers(lay).SoilIndex).ShearStiffnessZ
+                    soildata.PassiveSpringsB(Ii).Depth = soilsprop(boring.Layers(lay).SoilTypeIndex).InterfaceFriction
+                    soildata.PassiveSpringsB(Ii).Kx(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).ShearStiffnessZ
                     ' Only PressureAv is set here. PressureAu is filled by the side A loop below.
-                    soildata.PressureAv(Ii) = soilsprop(boring.Layers(lay).SoilIndex).PoissonRatio
+                    soildata.PressureAv(Ii) = soilsprop(boring.Layers(lay).SoilTypeIndex).PoissonRatio
 
                     If ifind Then
                         If trovato2 Then
-                            Call UnitConversions.AdjustForSoilSpringSuProfiles(soildata.PassiveSpringsB(Ii), soilsprop(boring.Layers(lay).SoilIndex), boring.Layers(lay).SoilIndex, iwal, boring, design, soildata.RES.EL(Ii), profiles, mcF_Su)
+                            Call UnitConversions.AdjustForSoilSpringSuProfiles(soildata.PassiveSpringsB(Ii), soilsprop(boring.Layers(lay).SoilTypeIndex), boring.Layers(lay).SoilTypeIndex, iwal, boring, design, soildata.RES.EL(Ii), profiles, mcF_Su)
                         End If
                     End If
                 Next Ii
@@ -331,38 +331,38 @@ Partial Module SoilSpringSetup
                         End If
                     End If
                     lay = Math.Min(lay, nlayers)
-                    soildata.PassiveSpringsA(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilIndex
+                    soildata.PassiveSpringsA(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilTypeIndex
                     soildata.PassiveSpringsA(Ii).LayerIds(iwal) = lay
-                    If soilsprop(boring.Layers(lay).SoilIndex).SoilType <> BinaryResources.GetInt(0) Then 'soil is not a non-structural fill or cohesive soil
+                    If soilsprop(boring.Layers(lay).SoilTypeIndex).SoilType <> BinaryResources.GetInt(0) Then 'soil is not a non-structural fill or cohesive soil
                         soildata.PassiveSpringsA(Ii).IsDrained(iwal) = BinaryResources.GetInt(1) <> 0
                     Else
-                        soildata.PassiveSpringsA(Ii).IsDrained(iwal) = soilsprop(boring.Layers(lay).SoilIndex).IsUndrained
+                        soildata.PassiveSpringsA(Ii).IsDrained(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).IsUndrained
                     End If
 
                     mcF_Tanphi = BinaryResources.GetDouble(9)
                     mcF_Su = BinaryResources.GetDouble(9)
                     mcf_fr = BinaryResources.GetDouble(9)
-                    Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).Cohesion / kpa_To_sft
+                    Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).Cohesion / kpa_To_sft
 
-                    If walprop(iwal).SoilCode_Use And soilsprop(boring.Layers(lay).SoilIndex).UseInVariation And If(walprop(iwal).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
+                    If walprop(iwal).SoilCode_Use And soilsprop(boring.Layers(lay).SoilTypeIndex).UseInVariation And If(walprop(iwal).UseMultipleCodes, 1, 0) = BinaryResources.GetInt(1) Then
                         'get from stage
                         mcF_Su = SoilCodeDefaults.Columns(walprop(iwal).SoilCode_Index).Cases(walprop(iwal).SoilCode_Case).F_Su
                         mcF_Tanphi = SoilCodeDefaults.Columns(walprop(iwal).SoilCode_Index).Cases(walprop(iwal).SoilCode_Case).F_C
                         mcf_fr = SoilCodeDefaults.Columns(walprop(iwal).SoilCode_Index).Cases(walprop(iwal).SoilCode_Case).F_Fr
 
-                        phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcf_fr)
-                    ElseIf soilsprop(boring.Layers(lay).SoilIndex).UseInVariation And walprop(iwal).UseMultipleCodes Then
+                        phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcf_fr)
+                    ElseIf soilsprop(boring.Layers(lay).SoilTypeIndex).UseInVariation And walprop(iwal).UseMultipleCodes Then
                         'use stage 1 codes
                         mcF_Su = stagecodes.Cases(BinaryResources.GetInt(1)).F_Su
                         mcF_Tanphi = stagecodes.Cases(BinaryResources.GetInt(1)).F_C
                         mcf_fr = stagecodes.Cases(BinaryResources.GetInt(1)).F_Fr
-                        phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcf_fr)
+                        phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcf_fr)
                     Else
-                        phi_sp = soilsprop(boring.Layers(lay).SoilIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)    'convert friction to radian
-                        Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).Cohesion / kpa_To_sft
+                        phi_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)    'convert friction to radian
+                        Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).Cohesion / kpa_To_sft
                     End If
 
-                    If soilsprop(boring.Layers(lay).SoilIndex).SoilType = BinaryResources.GetInt(0) Then 'soil is non-structural fill or cohesive soil
+                    If soilsprop(boring.Layers(lay).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then 'soil is non-structural fill or cohesive soil
                         soildata.PassiveSpringsA(Ii).SoilType(iwal) = BinaryResources.GetInt(0)
                         'find the value of undrained strength
                         Select Case walprop(iwal).UndrainedAnalysis
@@ -370,48 +370,48 @@ Partial Module SoilSpringSetup
                                 Cu_sp = Cu_sp / mcF_Tanphi
                             Case 1
                                 phi_sp = BinaryResources.GetDouble(8)
-                                Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).UndrainedShearStrength / (kpa_To_sft * mcF_Su)
+                                Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).UndrainedShearStrength / (kpa_To_sft * mcF_Su)
                                 ' trovato3 is separate from trovato2, so side A profile
                                 ' adjustments do not depend on what the side B pass assigned.
                                 trovato3 = BinaryResources.GetInt(0) <> 0
                             Case 2
-                                If soilsprop(boring.Layers(lay).SoilIndex).IsUndrained Then
-                                    Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).UndrainedShearStrength / (kpa_To_sft * mcF_Su)
+                                If soilsprop(boring.Layers(lay).SoilTypeIndex).IsUndrained Then
+                                    Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).UndrainedShearStrength / (kpa_To_sft * mcF_Su)
                                     phi_sp = BinaryResources.GetDouble(8)
                                     trovato3 = BinaryResources.GetInt(0) <> 0
                                 End If
                             Case 3
-                                phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilIndex).FRu * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcF_Su)
-                                Cu_sp = soilsprop(boring.Layers(lay).SoilIndex).UndrainedShearStrength / (mcF_Su * kpa_To_sft)
+                                phi_sp = Math.Atan(Math.Tan(stageprop(boring.Layers(lay).SoilTypeIndex).FRu * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / mcF_Su)
+                                Cu_sp = soilsprop(boring.Layers(lay).SoilTypeIndex).UndrainedShearStrength / (mcF_Su * kpa_To_sft)
                         End Select
                     Else
                         Cu_sp = Cu_sp / mcF_Tanphi
                     End If
 
                     'Setup for weathered rock similar to rock but model can be m-c or Hoek-Brown.
-                    If soilsprop(boring.Layers(lay).SoilIndex).SoilType = BinaryResources.GetInt(16) Then
-                        If soilsprop(boring.Layers(lay).SoilIndex).RockStrengthModel > BinaryResources.GetInt(1) Then
-                            RockShearModels.ShearStrength.SetFrictionAndCohesion(soilsprop(boring.Layers(lay).SoilIndex), soildata.ResultsRa(Ii, iwal), mcF_Su, phi_sp, Cu_sp)
+                    If soilsprop(boring.Layers(lay).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
+                        If soilsprop(boring.Layers(lay).SoilTypeIndex).RockStrengthModel > BinaryResources.GetInt(1) Then
+                            RockShearModels.ShearStrength.SetFrictionAndCohesion(soilsprop(boring.Layers(lay).SoilTypeIndex), soildata.ResultsRa(Ii, iwal), mcF_Su, phi_sp, Cu_sp)
                         End If
                     End If
 
                     soildata.PassiveSpringsA(Ii).VoidRatio(iwal) = phi_sp
                     soildata.PassiveSpringsA(Ii).Cohesion(iwal) = Cu_sp
-                    soildata.PassiveSpringsA(Ii).Bond(iwal) = soilsprop(boring.Layers(lay).SoilIndex).BondConcreteWalls
-                    soildata.PassiveSpringsA(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilIndex
-                    soildata.PassiveSpringsA(Ii).FrictionAngle(iwal) = soilsprop(boring.Layers(lay).SoilIndex).UnitWeightTotal / kpa_To_sft
-                    soildata.PassiveSpringsA(Ii).UnitWeight(iwal) = soilsprop(boring.Layers(lay).SoilIndex).UnitWeightDry / kpa_To_sft
-                    soildata.PassiveSpringsA(Ii).e50(iwal) = soilsprop(boring.Layers(lay).SoilIndex).e50 / BinaryResources.GetDouble(88)
-                    soildata.PassiveSpringsA(Ii).Stiffness(iwal) = soilsprop(boring.Layers(lay).SoilIndex).kReese / kpa_To_sft * pc_over_pa_oneHalf
+                    soildata.PassiveSpringsA(Ii).Bond(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).BondConcreteWalls
+                    soildata.PassiveSpringsA(Ii).SoilIndex(iwal) = boring.Layers(lay).SoilTypeIndex
+                    soildata.PassiveSpringsA(Ii).FrictionAngle(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).UnitWeightTotal / kpa_To_sft
+                    soildata.PassiveSpringsA(Ii).UnitWeight(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).UnitWeightDry / kpa_To_sft
+                    soildata.PassiveSpringsA(Ii).e50(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                    soildata.PassiveSpringsA(Ii).Stiffness(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).kReese / kpa_To_sft * pc_over_pa_oneHalf
                     soildata.PassiveSpringsA(Ii).OCR(BinaryResources.GetInt(1)) = boring.Layers(lay).OCR
                     soildata.PassiveSpringsA(Ii).Ko(iwal) = boring.Layers(lay).Ko
 
-                    soildata.PassiveSpringsA(Ii).Depth = soilsprop(boring.Layers(lay).SoilIndex).InterfaceFriction
-                    soildata.PassiveSpringsA(Ii).Kx(iwal) = soilsprop(boring.Layers(lay).SoilIndex).ShearStiffnessZ
-                    soildata.PressureAu(Ii) = soilsprop(boring.Layers(lay).SoilIndex).PoissonRatio
+                    soildata.PassiveSpringsA(Ii).Depth = soilsprop(boring.Layers(lay).SoilTypeIndex).InterfaceFriction
+                    soildata.PassiveSpringsA(Ii).Kx(iwal) = soilsprop(boring.Layers(lay).SoilTypeIndex).ShearStiffnessZ
+                    soildata.PressureAu(Ii) = soilsprop(boring.Layers(lay).SoilTypeIndex).PoissonRatio
                     If ifind Then
                         If trovato3 Then
-                            Call UnitConversions.AdjustForSoilSpringSuProfiles(soildata.PassiveSpringsA(Ii), soilsprop(boring.Layers(lay).SoilIndex), boring.Layers(lay).SoilIndex, iwal, boring, design, soildata.RES.EL(Ii), profiles, mcF_Su)
+                            Call UnitConversions.AdjustForSoilSpringSuProfiles(soildata.PassiveSpringsA(Ii), soilsprop(boring.Layers(lay).SoilTypeIndex), boring.Layers(lay).SoilTypeIndex, iwal, boring, design, soildata.RES.EL(Ii), profiles, mcF_Su)
                         End If
 
                     End If

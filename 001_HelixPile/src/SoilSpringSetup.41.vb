@@ -323,21 +323,21 @@ Partial Module SoilSpringSetup
                 Case 1
                     Try
                         For DEPTHCOUNTER = 0 To RES.NodeCount()
-                            RES.ActiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).a
-                            RES.ActiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).a
-                            RES.PassiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).a
-                            RES.PassiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).a
+                            RES.ActiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex
+                            RES.ActiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex
+                            RES.PassiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex
+                            RES.PassiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex
                             RES.ActiveSpringsA(DEPTHCOUNTER).LayerIds(iii) = 1
                             RES.ActiveSpringsB(DEPTHCOUNTER).LayerIds(iii) = 1
                             RES.PassiveSpringsA(DEPTHCOUNTER).LayerIds(iii) = 1
                             RES.PassiveSpringsB(DEPTHCOUNTER).LayerIds(iii) = 1
-                            RES.ActiveSpringsA(DEPTHCOUNTER).FrictionAngle(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).UnitWeightTotal / UnitFactor
-                            RES.ActiveSpringsA(DEPTHCOUNTER).UnitWeight(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).UnitWeightDry / UnitFactor
-                            RES.ActiveSpringsA(DEPTHCOUNTER).e50(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).e50 / BinaryResources.GetDouble(88)
-                            RES.ActiveSpringsA(DEPTHCOUNTER).Stiffness(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).kReese / UnitFactor * ReeseFactor
+                            RES.ActiveSpringsA(DEPTHCOUNTER).FrictionAngle(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).UnitWeightTotal / UnitFactor
+                            RES.ActiveSpringsA(DEPTHCOUNTER).UnitWeight(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).UnitWeightDry / UnitFactor
+                            RES.ActiveSpringsA(DEPTHCOUNTER).e50(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                            RES.ActiveSpringsA(DEPTHCOUNTER).Stiffness(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).kReese / UnitFactor * ReeseFactor
                             RES.ActiveSpringsA(DEPTHCOUNTER).OCR(0) = BasePro.Layers(PROFILEPOINTER_ini).OCR
                             RES.ActiveSpringsA(DEPTHCOUNTER).Ko(iii) = BasePro.Layers(PROFILEPOINTER_ini).Ko
-                            RES.ActiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).a
+                            RES.ActiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex
                             RES.ActiveSpringsB(DEPTHCOUNTER).FrictionAngle(iii) = RES.ActiveSpringsA(DEPTHCOUNTER).FrictionAngle(iii)
                             RES.ActiveSpringsB(DEPTHCOUNTER).UnitWeight(iii) = RES.ActiveSpringsA(DEPTHCOUNTER).UnitWeight(iii)
                             RES.ActiveSpringsB(DEPTHCOUNTER).e50(iii) = RES.ActiveSpringsA(DEPTHCOUNTER).e50(iii)
@@ -345,7 +345,7 @@ Partial Module SoilSpringSetup
                             RES.ActiveSpringsB(DEPTHCOUNTER).OCR(0) = BasePro.Layers(PROFILEPOINTER_ini).OCR
                             RES.ActiveSpringsB(DEPTHCOUNTER).Ko(iii) = RES.ActiveSpringsA(DEPTHCOUNTER).Ko(iii)
 
-                            RES.PassiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).a
+                            RES.PassiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex
                             RES.PassiveSpringsB(DEPTHCOUNTER).FrictionAngle = RES.ActiveSpringsA(DEPTHCOUNTER).FrictionAngle
                             RES.PassiveSpringsB(DEPTHCOUNTER).UnitWeight = RES.ActiveSpringsA(DEPTHCOUNTER).UnitWeight
                             RES.PassiveSpringsB(DEPTHCOUNTER).e50 = RES.ActiveSpringsA(DEPTHCOUNTER).e50
@@ -353,24 +353,24 @@ Partial Module SoilSpringSetup
                             RES.PassiveSpringsB(DEPTHCOUNTER).OCR(0) = BasePro.Layers(PROFILEPOINTER_ini).OCR
                             RES.PassiveSpringsB(DEPTHCOUNTER).Ko = RES.ActiveSpringsA(DEPTHCOUNTER).Ko
 
-                            RES.PassiveSpringsA(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).ShearStiffnessZ
-                            RES.PassiveSpringsB(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).ShearStiffnessZ
+                            RES.PassiveSpringsA(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).ShearStiffnessZ
+                            RES.PassiveSpringsB(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).ShearStiffnessZ
 
-                            RES.PassiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).a
+                            RES.PassiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex
                             RES.PassiveSpringsA(DEPTHCOUNTER).FrictionAngle(iii) = RES.ActiveSpringsA(DEPTHCOUNTER).FrictionAngle(iii)
                             RES.PassiveSpringsA(DEPTHCOUNTER).UnitWeight(iii) = RES.ActiveSpringsA(DEPTHCOUNTER).UnitWeight(iii)
                             RES.PassiveSpringsA(DEPTHCOUNTER).e50(iii) = RES.ActiveSpringsA(DEPTHCOUNTER).e50(iii)
                             RES.PassiveSpringsA(DEPTHCOUNTER).Stiffness(iii) = RES.ActiveSpringsA(DEPTHCOUNTER).Stiffness(iii)
                             RES.PassiveSpringsA(DEPTHCOUNTER).OCR(0) = BasePro.Layers(PROFILEPOINTER_ini).OCR
                             RES.PassiveSpringsA(DEPTHCOUNTER).Ko = RES.ActiveSpringsA(DEPTHCOUNTER).Ko
-                            RES.PressureAu(DEPTHCOUNTER) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).PoissonRatio
-                            RES.PressureAv(DEPTHCOUNTER) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).PoissonRatio
-                            RES.PassiveSpringsA(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).InterfaceFriction
-                            RES.PassiveSpringsB(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).InterfaceFriction
-                            RES.ActiveSpringsA(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).InterfaceFriction
-                            RES.ActiveSpringsB(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).InterfaceFriction
-                            RES.ActiveSpringsA(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).ShearStiffnessZ
-                            RES.ActiveSpringsB(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).a).ShearStiffnessZ
+                            RES.PressureAu(DEPTHCOUNTER) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).PoissonRatio
+                            RES.PressureAv(DEPTHCOUNTER) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).PoissonRatio
+                            RES.PassiveSpringsA(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).InterfaceFriction
+                            RES.PassiveSpringsB(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).InterfaceFriction
+                            RES.ActiveSpringsA(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).InterfaceFriction
+                            RES.ActiveSpringsB(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).InterfaceFriction
+                            RES.ActiveSpringsA(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).ShearStiffnessZ
+                            RES.ActiveSpringsB(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER_ini).SoilTypeIndex).ShearStiffnessZ
 
                         Next
                     Catch ex As Exception
@@ -392,35 +392,35 @@ Partial Module SoilSpringSetup
 
                         'ZZZ that is for above last level of profile used to render level of wall and nll
                         PROFILEPOINTER = Math.Min(PROFILEPOINTER, NLAYERS)
-                        If Soils_i(BasePro.Layers(PROFILEPOINTER).a).SoilType = 1 Then
-                            RES.ActiveSpringsB(DEPTHCOUNTER).IsDrained(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).IsUndrained
-                            RES.PassiveSpringsB(DEPTHCOUNTER).IsDrained(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).IsUndrained
+                        If Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).SoilType = 1 Then
+                            RES.ActiveSpringsB(DEPTHCOUNTER).IsDrained(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).IsUndrained
+                            RES.PassiveSpringsB(DEPTHCOUNTER).IsDrained(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).IsUndrained
                         End If
-                        RES.ActiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).a
-                        RES.PassiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).a
+                        RES.ActiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).SoilTypeIndex
+                        RES.PassiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).SoilTypeIndex
                         RES.ActiveSpringsB(DEPTHCOUNTER).LayerIds(iii) = PROFILEPOINTER
                         RES.PassiveSpringsB(DEPTHCOUNTER).LayerIds(iii) = PROFILEPOINTER
-                        RES.ActiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).a
-                        RES.ActiveSpringsB(DEPTHCOUNTER).FrictionAngle(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).UnitWeightTotal / UnitFactor
-                        RES.ActiveSpringsB(DEPTHCOUNTER).UnitWeight(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).UnitWeightDry / UnitFactor
-                        RES.ActiveSpringsB(DEPTHCOUNTER).e50(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).e50 / BinaryResources.GetDouble(88)
-                        RES.ActiveSpringsB(DEPTHCOUNTER).Stiffness(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).kReese / UnitFactor * ReeseFactor
+                        RES.ActiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).SoilTypeIndex
+                        RES.ActiveSpringsB(DEPTHCOUNTER).FrictionAngle(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).UnitWeightTotal / UnitFactor
+                        RES.ActiveSpringsB(DEPTHCOUNTER).UnitWeight(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).UnitWeightDry / UnitFactor
+                        RES.ActiveSpringsB(DEPTHCOUNTER).e50(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                        RES.ActiveSpringsB(DEPTHCOUNTER).Stiffness(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).kReese / UnitFactor * ReeseFactor
                         RES.ActiveSpringsB(DEPTHCOUNTER).OCR(0) = BasePro.Layers(PROFILEPOINTER).OCR
                         RES.ActiveSpringsB(DEPTHCOUNTER).Ko(iii) = (BasePro.Layers(PROFILEPOINTER).Ko)
-                        RES.ActiveSpringsB(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER).a).InterfaceFriction
-                        RES.ActiveSpringsB(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).ShearStiffnessZ
+                        RES.ActiveSpringsB(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).InterfaceFriction
+                        RES.ActiveSpringsB(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).ShearStiffnessZ
 
-                        RES.PassiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).a
+                        RES.PassiveSpringsB(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).SoilTypeIndex
                         RES.PassiveSpringsB(DEPTHCOUNTER).FrictionAngle(iii) = RES.ActiveSpringsB(DEPTHCOUNTER).FrictionAngle(iii)
                         RES.PassiveSpringsB(DEPTHCOUNTER).UnitWeight(iii) = RES.ActiveSpringsB(DEPTHCOUNTER).UnitWeight(iii)
                         RES.PassiveSpringsB(DEPTHCOUNTER).e50(iii) = RES.ActiveSpringsB(DEPTHCOUNTER).e50(iii)
                         RES.PassiveSpringsB(DEPTHCOUNTER).Stiffness(iii) = RES.ActiveSpringsB(DEPTHCOUNTER).Stiffness(iii)
                         RES.PassiveSpringsB(DEPTHCOUNTER).OCR(0) = BasePro.Layers(PROFILEPOINTER).OCR
                         RES.PassiveSpringsB(DEPTHCOUNTER).Ko(iii) = BasePro.Layers(PROFILEPOINTER).Ko
-                        RES.PressureAv(DEPTHCOUNTER) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).PoissonRatio
-                        RES.PassiveSpringsB(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER).a).InterfaceFriction
+                        RES.PressureAv(DEPTHCOUNTER) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).PoissonRatio
+                        RES.PassiveSpringsB(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).InterfaceFriction
 
-                        RES.PassiveSpringsB(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).ShearStiffnessZ
+                        RES.PassiveSpringsB(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).ShearStiffnessZ
 
                     Next 'DEPTHCOUNTER
                     PROFILEPOINTER = 1
@@ -438,39 +438,39 @@ Partial Module SoilSpringSetup
 
                         'ZZZ that is for above last level of profile used to render level of wall and nll
                         PROFILEPOINTER = Math.Min(PROFILEPOINTER, NLAYERS)
-                        RES.ActiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).a
-                        RES.PassiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).a
+                        RES.ActiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).SoilTypeIndex
+                        RES.PassiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).SoilTypeIndex
                         RES.ActiveSpringsA(DEPTHCOUNTER).LayerIds(iii) = PROFILEPOINTER
                         RES.PassiveSpringsA(DEPTHCOUNTER).LayerIds(iii) = PROFILEPOINTER
-                        If Soils_i(BasePro.Layers(PROFILEPOINTER).a).SoilType <> 1 Then
+                        If Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).SoilType <> 1 Then
                             RES.ActiveSpringsA(DEPTHCOUNTER).IsDrained(iii) = False
                             RES.PassiveSpringsA(DEPTHCOUNTER).IsDrained(iii) = False
                         Else
-                            RES.ActiveSpringsA(DEPTHCOUNTER).IsDrained(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).IsUndrained
-                            RES.PassiveSpringsA(DEPTHCOUNTER).IsDrained(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).IsUndrained
+                            RES.ActiveSpringsA(DEPTHCOUNTER).IsDrained(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).IsUndrained
+                            RES.PassiveSpringsA(DEPTHCOUNTER).IsDrained(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).IsUndrained
                         End If
-                        RES.ActiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).a
-                        RES.ActiveSpringsA(DEPTHCOUNTER).FrictionAngle(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).UnitWeightTotal / UnitFactor
-                        RES.ActiveSpringsA(DEPTHCOUNTER).UnitWeight(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).UnitWeightDry / UnitFactor
-                        RES.ActiveSpringsA(DEPTHCOUNTER).e50(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).e50 / BinaryResources.GetDouble(88)
-                        RES.ActiveSpringsA(DEPTHCOUNTER).Stiffness(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).kReese / UnitFactor * ReeseFactor
+                        RES.ActiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).SoilTypeIndex
+                        RES.ActiveSpringsA(DEPTHCOUNTER).FrictionAngle(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).UnitWeightTotal / UnitFactor
+                        RES.ActiveSpringsA(DEPTHCOUNTER).UnitWeight(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).UnitWeightDry / UnitFactor
+                        RES.ActiveSpringsA(DEPTHCOUNTER).e50(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                        RES.ActiveSpringsA(DEPTHCOUNTER).Stiffness(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).kReese / UnitFactor * ReeseFactor
                         RES.ActiveSpringsA(DEPTHCOUNTER).OCR(0) = BasePro.Layers(PROFILEPOINTER).OCR
                         RES.ActiveSpringsA(DEPTHCOUNTER).Ko(iii) = (BasePro.Layers(PROFILEPOINTER).Ko)
-                        RES.ActiveSpringsA(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER).a).InterfaceFriction
-                        RES.ActiveSpringsA(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).ShearStiffnessZ
+                        RES.ActiveSpringsA(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).InterfaceFriction
+                        RES.ActiveSpringsA(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).ShearStiffnessZ
 
-                        RES.PassiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).a
+                        RES.PassiveSpringsA(DEPTHCOUNTER).SoilIndex(iii) = BasePro.Layers(PROFILEPOINTER).SoilTypeIndex
                         RES.PassiveSpringsA(DEPTHCOUNTER).FrictionAngle(iii) = RES.ActiveSpringsA(DEPTHCOUNTER).FrictionAngle(iii)
                         RES.PassiveSpringsA(DEPTHCOUNTER).UnitWeight(iii) = RES.ActiveSpringsA(DEPTHCOUNTER).UnitWeight(iii)
                         RES.PassiveSpringsA(DEPTHCOUNTER).e50(iii) = RES.ActiveSpringsA(DEPTHCOUNTER).e50(iii)
                         RES.PassiveSpringsA(DEPTHCOUNTER).Stiffness(iii) = RES.ActiveSpringsA(DEPTHCOUNTER).Stiffness(iii)
                         RES.PassiveSpringsA(DEPTHCOUNTER).OCR(0) = BasePro.Layers(PROFILEPOINTER).OCR
                         RES.PassiveSpringsA(DEPTHCOUNTER).Ko(iii) = BasePro.Layers(PROFILEPOINTER).Ko
-                        RES.PressureAu(DEPTHCOUNTER) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).PoissonRatio
+                        RES.PressureAu(DEPTHCOUNTER) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).PoissonRatio
 
-                        RES.PassiveSpringsA(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER).a).InterfaceFriction
+                        RES.PassiveSpringsA(DEPTHCOUNTER).Depth = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).InterfaceFriction
 
-                        RES.PassiveSpringsA(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).a).ShearStiffnessZ
+                        RES.PassiveSpringsA(DEPTHCOUNTER).Kx(iii) = Soils_i(BasePro.Layers(PROFILEPOINTER).SoilTypeIndex).ShearStiffnessZ
                     Next
             End Select
         Next

@@ -483,27 +483,27 @@ Partial Module SoilSpringSetup
 
                     For i = 0 To theSoilSprings.NodeCount
 
-                        theSoilSprings.ActiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex
-                        theSoilSprings.ActiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex
+                        theSoilSprings.ActiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex
+                        theSoilSprings.ActiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex
                         theSoilSprings.ActiveSpringsA(i).LayerIndex(j) = 1
                         theSoilSprings.ActiveSpringsB(i).LayerIndex(j) = 1
 
                         ' Any soil type other than 1 is always treated as undrained; only type 1
                         ' reads its own IsUndrained flag.
-                        If (spProp(LayerStratigraphy.Layers(Layer).SoilIndex).SoilType <> 1) Then
+                        If (spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).SoilType <> 1) Then
                             theSoilSprings.ActiveSpringsA(i).IsUndrained(j) = True
                             theSoilSprings.ActiveSpringsB(i).IsUndrained(j) = True
                         Else
-                            theSoilSprings.ActiveSpringsA(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).IsUndrained
-                            theSoilSprings.ActiveSpringsB(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).IsUndrained
+                            theSoilSprings.ActiveSpringsA(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).IsUndrained
+                            theSoilSprings.ActiveSpringsB(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).IsUndrained
                         End If
 
-                        theSoilSprings.ActiveSpringsA(i).UnitWeightTotal(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).UnitWeightTotal / DistanceUnit
-                        theSoilSprings.ActiveSpringsA(i).UnitWeightDry(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).UnitWeightDry / DistanceUnit
+                        theSoilSprings.ActiveSpringsA(i).UnitWeightTotal(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).UnitWeightTotal / DistanceUnit
+                        theSoilSprings.ActiveSpringsA(i).UnitWeightDry(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).UnitWeightDry / DistanceUnit
                         ' e50 is not scaled by the length conversion; only the fixed factor
                         ' applies.
-                        theSoilSprings.ActiveSpringsA(i).e50(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).e50 / BinaryResources.GetDouble(88)  'strain
-                        theSoilSprings.ActiveSpringsA(i).Stiffness(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).kReese / DistanceUnit * SoilSpringarea
+                        theSoilSprings.ActiveSpringsA(i).e50(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)  'strain
+                        theSoilSprings.ActiveSpringsA(i).Stiffness(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).kReese / DistanceUnit * SoilSpringarea
 
 
                         ' OCR is written to slot 0 whatever the stage, so each later stage
@@ -511,7 +511,7 @@ Partial Module SoilSpringSetup
                         theSoilSprings.ActiveSpringsA(i).OCR(0) = LayerStratigraphy.Layers(Layer).OCR
                         theSoilSprings.ActiveSpringsA(i).Ko(j) = LayerStratigraphy.Layers(Layer).Ko
 
-                        theSoilSprings.ActiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex ' index for soil parameters
+                        theSoilSprings.ActiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex ' index for soil parameters
                         theSoilSprings.ActiveSpringsB(i).UnitWeightTotal(j) = theSoilSprings.ActiveSpringsA(i).UnitWeightTotal(j)
                         theSoilSprings.ActiveSpringsB(i).UnitWeightDry(j) = theSoilSprings.ActiveSpringsA(i).UnitWeightDry(j)
                         theSoilSprings.ActiveSpringsB(i).e50(j) = theSoilSprings.ActiveSpringsA(i).e50(j)
@@ -523,14 +523,14 @@ Partial Module SoilSpringSetup
 
                         ' PressureAu and PressureAv are per node, not per stage, so each call
                         ' overwrites what the previous stage or side wrote.
-                        theSoilSprings.PressureAu(i) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).PoissonRatio
+                        theSoilSprings.PressureAu(i) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).PoissonRatio
 
-                        theSoilSprings.PressureAv(i) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).PoissonRatio
-                        theSoilSprings.ActiveSpringsA(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).InterfaceFriction
-                        theSoilSprings.ActiveSpringsB(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).InterfaceFriction
+                        theSoilSprings.PressureAv(i) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).PoissonRatio
+                        theSoilSprings.ActiveSpringsA(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).InterfaceFriction
+                        theSoilSprings.ActiveSpringsB(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).InterfaceFriction
 
-                        theSoilSprings.ActiveSpringsA(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).ShearStiffnessZ
-                        theSoilSprings.ActiveSpringsB(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).ShearStiffnessZ
+                        theSoilSprings.ActiveSpringsA(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).ShearStiffnessZ
+                        theSoilSprings.ActiveSpringsB(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).ShearStiffnessZ
 
                     Next
 
@@ -573,27 +573,27 @@ Partial Module SoilSpringSetup
 
                     ' B springs get IsUndrained written only for soil type 1. For other types the
                     ' flag already held for stage j is left as it is.
-                    If (spProp(LayerStratigraphy.Layers(Layer).SoilIndex).SoilType = 1) Then
-                        theSoilSprings.ActiveSpringsB(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).IsUndrained
+                    If (spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).SoilType = 1) Then
+                        theSoilSprings.ActiveSpringsB(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).IsUndrained
                     End If
 
-                    theSoilSprings.ActiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex
+                    theSoilSprings.ActiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex
                     theSoilSprings.ActiveSpringsB(i).LayerIndex(j) = Layer
-                    theSoilSprings.ActiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex ' index for soil parameters
-                    theSoilSprings.ActiveSpringsB(i).UnitWeightTotal(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).UnitWeightTotal / DistanceUnit
-                    theSoilSprings.ActiveSpringsB(i).UnitWeightDry(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).UnitWeightDry / DistanceUnit
-                    theSoilSprings.ActiveSpringsB(i).e50(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).e50 / BinaryResources.GetDouble(88)
-                    theSoilSprings.ActiveSpringsB(i).Stiffness(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).kReese / DistanceUnit * SoilSpringarea
+                    theSoilSprings.ActiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex ' index for soil parameters
+                    theSoilSprings.ActiveSpringsB(i).UnitWeightTotal(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).UnitWeightTotal / DistanceUnit
+                    theSoilSprings.ActiveSpringsB(i).UnitWeightDry(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).UnitWeightDry / DistanceUnit
+                    theSoilSprings.ActiveSpringsB(i).e50(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                    theSoilSprings.ActiveSpringsB(i).Stiffness(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).kReese / DistanceUnit * SoilSpringarea
 
 
                     theSoilSprings.ActiveSpringsB(i).OCR(0) = LayerStratigraphy.Layers(Layer).OCR
                     theSoilSprings.ActiveSpringsB(i).Ko(j) = LayerStratigraphy.Layers(Layer).Ko
-                    theSoilSprings.ActiveSpringsB(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).InterfaceFriction
-                    theSoilSprings.ActiveSpringsB(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).ShearStiffnessZ
+                    theSoilSprings.ActiveSpringsB(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).InterfaceFriction
+                    theSoilSprings.ActiveSpringsB(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).ShearStiffnessZ
 
                     ' In the multi-layer case the left side writes only PressureAv, not
                     ' PressureAu.
-                    theSoilSprings.PressureAv(i) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).PoissonRatio
+                    theSoilSprings.PressureAv(i) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).PoissonRatio
 
                 Next
 
@@ -627,25 +627,25 @@ Partial Module SoilSpringSetup
                     'if bottom layer and still below ground surface, fix at last layer segment
                     Layer = Math.Min(Layer, LayersRBOR)
 
-                    theSoilSprings.ActiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex
+                    theSoilSprings.ActiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex
                     theSoilSprings.ActiveSpringsA(i).LayerIndex(j) = Layer
 
-                    If (spProp(LayerStratigraphy.Layers(Layer).SoilIndex).SoilType <> 1) Then
+                    If (spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).SoilType <> 1) Then
                         theSoilSprings.ActiveSpringsA(i).IsUndrained(j) = True
                     Else
-                        theSoilSprings.ActiveSpringsA(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).IsUndrained
+                        theSoilSprings.ActiveSpringsA(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).IsUndrained
                     End If
 
-                    theSoilSprings.ActiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex ' index for soil parameters
-                    theSoilSprings.ActiveSpringsA(i).UnitWeightTotal(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).UnitWeightTotal / DistanceUnit
-                    theSoilSprings.ActiveSpringsA(i).UnitWeightDry(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).UnitWeightDry / DistanceUnit
-                    theSoilSprings.ActiveSpringsA(i).e50(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).e50 / BinaryResources.GetDouble(88)
-                    theSoilSprings.ActiveSpringsA(i).Stiffness(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).kReese / DistanceUnit * SoilSpringarea
+                    theSoilSprings.ActiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex ' index for soil parameters
+                    theSoilSprings.ActiveSpringsA(i).UnitWeightTotal(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).UnitWeightTotal / DistanceUnit
+                    theSoilSprings.ActiveSpringsA(i).UnitWeightDry(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).UnitWeightDry / DistanceUnit
+                    theSoilSprings.ActiveSpringsA(i).e50(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                    theSoilSprings.ActiveSpringsA(i).Stiffness(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).kReese / DistanceUnit * SoilSpringarea
 
                     theSoilSprings.ActiveSpringsA(i).OCR(0) = LayerStratigraphy.Layers(Layer).OCR
                     theSoilSprings.ActiveSpringsA(i).Ko(j) = LayerStratigraphy.Layers(Layer).Ko
-                    theSoilSprings.ActiveSpringsA(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).InterfaceFriction
-                    theSoilSprings.ActiveSpringsA(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).ShearStiffnessZ
+                    theSoilSprings.ActiveSpringsA(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).InterfaceFriction
+                    theSoilSprings.ActiveSpringsA(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).ShearStiffnessZ
 
                 Next
 
@@ -678,28 +678,28 @@ Partial Module SoilSpringSetup
 
                     For i = 0 To theSoilSprings.NodeCount
 
-                        theSoilSprings.PassiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex
-                        theSoilSprings.PassiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex
+                        theSoilSprings.PassiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex
+                        theSoilSprings.PassiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex
                         theSoilSprings.PassiveSpringsA(i).LayerIndex(j) = 1
                         theSoilSprings.PassiveSpringsB(i).LayerIndex(j) = 1
 
-                        If (spProp(LayerStratigraphy.Layers(Layer).SoilIndex).SoilType <> 1) Then
+                        If (spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).SoilType <> 1) Then
                             theSoilSprings.PassiveSpringsA(i).IsUndrained(j) = True
                             theSoilSprings.PassiveSpringsB(i).IsUndrained(j) = True
                         Else
-                            theSoilSprings.PassiveSpringsA(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).IsUndrained
-                            theSoilSprings.PassiveSpringsB(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).IsUndrained
+                            theSoilSprings.PassiveSpringsA(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).IsUndrained
+                            theSoilSprings.PassiveSpringsB(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).IsUndrained
                         End If
 
 
-                        theSoilSprings.PassiveSpringsA(i).UnitWeightTotal(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).UnitWeightTotal / DistanceUnit
-                        theSoilSprings.PassiveSpringsA(i).UnitWeightDry(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).UnitWeightDry / DistanceUnit
-                        theSoilSprings.PassiveSpringsA(i).e50(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).e50 / BinaryResources.GetDouble(88) 'strain
-                        theSoilSprings.PassiveSpringsA(i).Stiffness(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).kReese / DistanceUnit * SoilSpringarea
+                        theSoilSprings.PassiveSpringsA(i).UnitWeightTotal(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).UnitWeightTotal / DistanceUnit
+                        theSoilSprings.PassiveSpringsA(i).UnitWeightDry(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).UnitWeightDry / DistanceUnit
+                        theSoilSprings.PassiveSpringsA(i).e50(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).e50 / BinaryResources.GetDouble(88) 'strain
+                        theSoilSprings.PassiveSpringsA(i).Stiffness(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).kReese / DistanceUnit * SoilSpringarea
                         theSoilSprings.PassiveSpringsA(i).OCR(0) = LayerStratigraphy.Layers(Layer).OCR
                         theSoilSprings.PassiveSpringsA(i).Ko(j) = LayerStratigraphy.Layers(Layer).Ko
 
-                        theSoilSprings.PassiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex ' index for soil parameters
+                        theSoilSprings.PassiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex ' index for soil parameters
                         theSoilSprings.PassiveSpringsB(i).UnitWeightTotal(j) = theSoilSprings.PassiveSpringsA(i).UnitWeightTotal(j)
                         theSoilSprings.PassiveSpringsB(i).UnitWeightDry(j) = theSoilSprings.PassiveSpringsA(i).UnitWeightDry(j)
                         theSoilSprings.PassiveSpringsB(i).e50(j) = theSoilSprings.PassiveSpringsA(i).e50(j)
@@ -709,18 +709,18 @@ Partial Module SoilSpringSetup
                         theSoilSprings.PassiveSpringsB(i).OCR(0) = LayerStratigraphy.Layers(Layer).OCR
                         theSoilSprings.PassiveSpringsB(i).Ko(j) = theSoilSprings.PassiveSpringsA(i).Ko(j)
 
-                        theSoilSprings.PassiveSpringsA(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).ShearStiffnessZ
-                        theSoilSprings.PassiveSpringsB(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).ShearStiffnessZ
+                        theSoilSprings.PassiveSpringsA(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).ShearStiffnessZ
+                        theSoilSprings.PassiveSpringsB(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).ShearStiffnessZ
 
 
-                        theSoilSprings.PassiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex ' index for soil parameters
+                        theSoilSprings.PassiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex ' index for soil parameters
                         ' Callers set up the right side after the left, so the per-node PressureAu
                         ' and PressureAv left at the end come from the right boring of the last
                         ' stage.
-                        theSoilSprings.PressureAu(i) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).PoissonRatio
-                        theSoilSprings.PressureAv(i) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).PoissonRatio
-                        theSoilSprings.PassiveSpringsA(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).InterfaceFriction
-                        theSoilSprings.PassiveSpringsB(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).InterfaceFriction
+                        theSoilSprings.PressureAu(i) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).PoissonRatio
+                        theSoilSprings.PressureAv(i) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).PoissonRatio
+                        theSoilSprings.PassiveSpringsA(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).InterfaceFriction
+                        theSoilSprings.PassiveSpringsB(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).InterfaceFriction
                     Next
 
 
@@ -753,25 +753,25 @@ Partial Module SoilSpringSetup
 
 
                     ' As on the left side, only soil type 1 writes IsUndrained for B springs here.
-                    If (spProp(LayerStratigraphy.Layers(Layer).SoilIndex).SoilType = 1) Then
-                        theSoilSprings.PassiveSpringsB(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).IsUndrained
+                    If (spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).SoilType = 1) Then
+                        theSoilSprings.PassiveSpringsB(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).IsUndrained
                     End If
 
 
-                    theSoilSprings.PassiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex
+                    theSoilSprings.PassiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex
                     theSoilSprings.PassiveSpringsB(i).LayerIndex(j) = Layer
-                    theSoilSprings.PassiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex ' index for soil parameters
+                    theSoilSprings.PassiveSpringsB(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex ' index for soil parameters
 
-                    theSoilSprings.PassiveSpringsB(i).UnitWeightTotal(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).UnitWeightTotal / DistanceUnit
-                    theSoilSprings.PassiveSpringsB(i).UnitWeightDry(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).UnitWeightDry / DistanceUnit
-                    theSoilSprings.PassiveSpringsB(i).e50(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).e50 / BinaryResources.GetDouble(88)
-                    theSoilSprings.PassiveSpringsB(i).Stiffness(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).kReese / DistanceUnit * SoilSpringarea
+                    theSoilSprings.PassiveSpringsB(i).UnitWeightTotal(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).UnitWeightTotal / DistanceUnit
+                    theSoilSprings.PassiveSpringsB(i).UnitWeightDry(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).UnitWeightDry / DistanceUnit
+                    theSoilSprings.PassiveSpringsB(i).e50(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                    theSoilSprings.PassiveSpringsB(i).Stiffness(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).kReese / DistanceUnit * SoilSpringarea
                     theSoilSprings.PassiveSpringsB(i).OCR(0) = LayerStratigraphy.Layers(Layer).OCR
 
                     theSoilSprings.PassiveSpringsB(i).Ko(j) = LayerStratigraphy.Layers(Layer).Ko
-                    theSoilSprings.PassiveSpringsB(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).InterfaceFriction
-                    theSoilSprings.PassiveSpringsB(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).ShearStiffnessZ
-                    theSoilSprings.PressureAv(i) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).PoissonRatio
+                    theSoilSprings.PassiveSpringsB(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).InterfaceFriction
+                    theSoilSprings.PassiveSpringsB(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).ShearStiffnessZ
+                    theSoilSprings.PressureAv(i) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).PoissonRatio
                 Next
 
                 ' The cursor restarts at the top layer for the A pass over the same nodes.
@@ -800,28 +800,28 @@ Partial Module SoilSpringSetup
                     'if bottom layer and still below ground surface, fix at last layer segment
                     Layer = Math.Min(Layer, LayersRBOR)
 
-                    theSoilSprings.PassiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex
+                    theSoilSprings.PassiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex
                     theSoilSprings.PassiveSpringsA(i).LayerIndex(j) = Layer
 
-                    If (spProp(LayerStratigraphy.Layers(Layer).SoilIndex).SoilType <> 1) Then
+                    If (spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).SoilType <> 1) Then
                         theSoilSprings.PassiveSpringsA(i).IsUndrained(j) = True
                     Else
-                        theSoilSprings.PassiveSpringsA(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).IsUndrained
+                        theSoilSprings.PassiveSpringsA(i).IsUndrained(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).IsUndrained
                     End If
 
-                    theSoilSprings.PassiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilIndex ' index for soil parameters
-                    theSoilSprings.PassiveSpringsA(i).UnitWeightTotal(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).UnitWeightTotal / DistanceUnit
-                    theSoilSprings.PassiveSpringsA(i).UnitWeightDry(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).UnitWeightDry / DistanceUnit
-                    theSoilSprings.PassiveSpringsA(i).e50(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).e50 / BinaryResources.GetDouble(88)
-                    theSoilSprings.PassiveSpringsA(i).Stiffness(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).kReese / DistanceUnit * SoilSpringarea
+                    theSoilSprings.PassiveSpringsA(i).SoilIndex(j) = LayerStratigraphy.Layers(Layer).SoilTypeIndex ' index for soil parameters
+                    theSoilSprings.PassiveSpringsA(i).UnitWeightTotal(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).UnitWeightTotal / DistanceUnit
+                    theSoilSprings.PassiveSpringsA(i).UnitWeightDry(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).UnitWeightDry / DistanceUnit
+                    theSoilSprings.PassiveSpringsA(i).e50(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).e50 / BinaryResources.GetDouble(88)
+                    theSoilSprings.PassiveSpringsA(i).Stiffness(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).kReese / DistanceUnit * SoilSpringarea
 
                     theSoilSprings.PassiveSpringsA(i).OCR(0) = LayerStratigraphy.Layers(Layer).OCR
                     theSoilSprings.PassiveSpringsA(i).Ko(j) = LayerStratigraphy.Layers(Layer).Ko
-                    theSoilSprings.PassiveSpringsA(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).InterfaceFriction
-                    theSoilSprings.PassiveSpringsA(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).ShearStiffnessZ
+                    theSoilSprings.PassiveSpringsA(i).InterfaceFriction = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).InterfaceFriction
+                    theSoilSprings.PassiveSpringsA(i).Kx(j) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).ShearStiffnessZ
                     ' In the multi-layer case the right side writes PressureAv from the B pass and
                     ' PressureAu from the A pass.
-                    theSoilSprings.PressureAu(i) = spProp(LayerStratigraphy.Layers(Layer).SoilIndex).PoissonRatio
+                    theSoilSprings.PressureAu(i) = spProp(LayerStratigraphy.Layers(Layer).SoilTypeIndex).PoissonRatio
                 Next
 
         End Select

@@ -67,9 +67,9 @@ Partial Module SoilSpringSetup
             For di = 1 To nqua
                 BlockM.AtRestT(di, _ANALYSISORDERNumber) = 0.0
                 If BlockM.RES.EL(di) <= Ystr Then
-                    _Density = Lndo(Soil.Layers(iActiveSoilLayer).MaterialIndex).UnitWeightTotal / _Density_Water
+                    _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightTotal / _Density_Water
                 Else
-                    _Density = Lndo(Soil.Layers(iActiveSoilLayer).MaterialIndex).UnitWeightDry / _Density_Water
+                    _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightDry / _Density_Water
                 End If
                 If BlockM.RES.EL(di) < LoadsApplied.LeftSurface(cnt_soil).Y Then
                     BlockM.AtRestT(di, _ANALYSISORDERNumber) = BlockM.AtRestT(di - 1, _ANALYSISORDERNumber) + _Density * (Math.Min(BlockM.RES.EL(di - 1), LoadsApplied.LeftSurface(cnt_soil).Y) - BlockM.RES.EL(di))
@@ -85,9 +85,9 @@ Partial Module SoilSpringSetup
                 End If
                 iActiveSoilLayer = Math.Min(iActiveSoilLayer, Soil.Nlayers)
                 If BlockM.RES.EL(di) <= Ystr Then
-                    _Density = Lndo(Soil.Layers(iActiveSoilLayer).MaterialIndex).UnitWeightTotal / _Density_Water
+                    _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightTotal / _Density_Water
                 Else
-                    _Density = Lndo(Soil.Layers(iActiveSoilLayer).MaterialIndex).UnitWeightDry / _Density_Water
+                    _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightDry / _Density_Water
                 End If
                 If BlockM.RES.EL(di) < LoadsApplied.LeftSurface(cnt_soil).Y Then
                     BlockM.AtRestT(di, _ANALYSISORDERNumber) = BlockM.AtRestT(di - 1, _ANALYSISORDERNumber) + _Density * (Math.Min(BlockM.RES.EL(di - 1), LoadsApplied.LeftSurface(cnt_soil).Y) - BlockM.RES.EL(di))
@@ -127,9 +127,9 @@ Partial Module SoilSpringSetup
                 For di = 1 To nqub
                     BlockM.AtRestU(di, _ANALYSISORDERNumber) = 0.0
                     If BlockM.RES.EL(di) <= Ywater Then
-                        _Density = Lndo(Soil.Layers(iActiveSoilLayer).MaterialIndex).UnitWeightTotal / _Density_Water
+                        _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightTotal / _Density_Water
                     Else
-                        _Density = Lndo(Soil.Layers(iActiveSoilLayer).MaterialIndex).UnitWeightDry / _Density_Water
+                        _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightDry / _Density_Water
                     End If
                     If BlockM.RES.EL(di) < LoadsApplied.RightSurface(cnt_wall).Y Then
                         BlockM.AtRestU(di, _ANALYSISORDERNumber) = BlockM.AtRestU(di - 1, _ANALYSISORDERNumber) + _Density * (Math.Min(BlockM.RES.EL(di - 1), LoadsApplied.RightSurface(cnt_wall).Y) - BlockM.RES.EL(di))
@@ -147,9 +147,9 @@ Partial Module SoilSpringSetup
                     End If
                     iActiveSoilLayer = Math.Min(iActiveSoilLayer, Soil.Nlayers)
                     If BlockM.RES.EL(di) <= Ywater Then
-                        _Density = Lndo(Soil.Layers(iActiveSoilLayer).MaterialIndex).UnitWeightTotal / _Density_Water
+                        _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightTotal / _Density_Water
                     Else
-                        _Density = Lndo(Soil.Layers(iActiveSoilLayer).MaterialIndex).UnitWeightDry / _Density_Water
+                        _Density = Lndo(Soil.Layers(iActiveSoilLayer).SoilTypeIndex).UnitWeightDry / _Density_Water
                     End If
                     If BlockM.RES.EL(di) < LoadsApplied.RightSurface(cnt_wall).Y Then
                         BlockM.AtRestU(di, _ANALYSISORDERNumber) = BlockM.AtRestU(di - 1, _ANALYSISORDERNumber) + _Density * (Math.Min(BlockM.RES.EL(di - 1), LoadsApplied.RightSurface(cnt_wall).Y) - BlockM.RES.EL(di))

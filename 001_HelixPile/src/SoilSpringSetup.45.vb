@@ -40,9 +40,9 @@ Partial Module SoilSpringSetup
                 For i = 1 To BC.AtRestT.GetUpperBound(0)
                     BC.AtRestT(i, StageIndex) = 0.0#
                     If BC.RES.EL(i) <= GroundSurfaceLevel Then
-                        dStress = cG(Cs.Layers(iL).a).UnitWeightTotal / LoadFactor
+                        dStress = cG(Cs.Layers(iL).SoilTypeIndex).UnitWeightTotal / LoadFactor
                     Else
-                        dStress = cG(Cs.Layers(iL).a).UnitWeightDry / LoadFactor
+                        dStress = cG(Cs.Layers(iL).SoilTypeIndex).UnitWeightDry / LoadFactor
                     End If
                     If BC.RES.EL(i) < EX.LeftSurface(nL).Y Then
                         BC.AtRestT(i, StageIndex) = BC.AtRestT(i - 1, StageIndex) + dStress * (Math.Min(BC.RES.EL(i - 1), EX.LeftSurface(nL).Y) - BC.RES.EL(i))
@@ -58,9 +58,9 @@ Partial Module SoilSpringSetup
                     End If
                     iL = Math.Min(iL, Cs.Nlayers)
                     If BC.RES.EL(i) <= GroundSurfaceLevel Then
-                        dStress = cG(Cs.Layers(iL).a).UnitWeightTotal / LoadFactor
+                        dStress = cG(Cs.Layers(iL).SoilTypeIndex).UnitWeightTotal / LoadFactor
                     Else
-                        dStress = cG(Cs.Layers(iL).a).UnitWeightDry / LoadFactor
+                        dStress = cG(Cs.Layers(iL).SoilTypeIndex).UnitWeightDry / LoadFactor
                     End If
                     If BC.RES.EL(i) < EX.LeftSurface(nL).Y Then
                         BC.AtRestT(i, StageIndex) = BC.AtRestT(i - 1, StageIndex) + dStress * (Math.Min(BC.RES.EL(i - 1), EX.LeftSurface(nL).Y) - BC.RES.EL(i))
@@ -164,9 +164,9 @@ Partial Module SoilSpringSetup
                 For i = 1 To BC.NodeCount()
                     BC.AtRestU(i, StageIndex) = 0.0#
                     If BC.RES.EL(i) <= GroundSurfaceLevel Then
-                        dStress = cG(Cs.Layers(iL).a).UnitWeightTotal / LoadFactor
+                        dStress = cG(Cs.Layers(iL).SoilTypeIndex).UnitWeightTotal / LoadFactor
                     Else
-                        dStress = cG(Cs.Layers(iL).a).UnitWeightDry / LoadFactor
+                        dStress = cG(Cs.Layers(iL).SoilTypeIndex).UnitWeightDry / LoadFactor
                     End If
                     If BC.RES.EL(i) < EX.RightSurface(nR).Y Then
                         BC.AtRestU(i, StageIndex) = BC.AtRestU(i - 1, StageIndex) + dStress * (Math.Min(BC.RES.EL(i - 1), EX.RightSurface(nR).Y) - BC.RES.EL(i))
@@ -183,9 +183,9 @@ Partial Module SoilSpringSetup
                     End If
                     iL = Math.Min(iL, Cs.Nlayers)
                     If BC.RES.EL(i) <= GroundSurfaceLevel Then
-                        dStress = cG(Cs.Layers(iL).a).UnitWeightTotal / LoadFactor
+                        dStress = cG(Cs.Layers(iL).SoilTypeIndex).UnitWeightTotal / LoadFactor
                     Else
-                        dStress = cG(Cs.Layers(iL).a).UnitWeightDry / LoadFactor
+                        dStress = cG(Cs.Layers(iL).SoilTypeIndex).UnitWeightDry / LoadFactor
                     End If
                     If BC.RES.EL(i) < EX.RightSurface(nR).Y Then
                         BC.AtRestU(i, StageIndex) = BC.AtRestU(i - 1, StageIndex) + dStress * (Math.Min(BC.RES.EL(i - 1), EX.RightSurface(nR).Y) - BC.RES.EL(i))

@@ -194,25 +194,25 @@ Partial Module SoilSpringSetup
             If vt3 > vtt Then
                 yLower = ytt
                 For j = vt3 To vtt - 1
-                    stressYw = -(yLower - Pw.Layers(j + 1).EL) * grounds(Pw.Layers(j).a).UnitWeightTotal
+                    stressYw = -(yLower - Pw.Layers(j + 1).EL) * grounds(Pw.Layers(j).SoilTypeIndex).UnitWeightTotal
                     yLower = Pw.Layers(j + 1).EL
                 Next j
-                stressYw -= (yLower - yW_at_x) * grounds(Pw.Layers(j).a).UnitWeightTotal
+                stressYw -= (yLower - yW_at_x) * grounds(Pw.Layers(j).SoilTypeIndex).UnitWeightTotal
             Else
                 ' When both elevations fall in the same layer, only that layer's UnitWeightTotal
                 ' applies, looked up in grounds through the layer's index a.
-                stressYw = -(ytt - yW_at_x) * grounds(Pw.Layers(vt3).a).UnitWeightTotal
+                stressYw = -(ytt - yW_at_x) * grounds(Pw.Layers(vt3).SoilTypeIndex).UnitWeightTotal
             End If
         Else
             If vt3 > vtt Then
                 yLower = yW_at_x
                 For j = vt3 To vtt - 1
-                    stressYw = (yLower - Pw.Layers(j + 1).EL) * grounds(Pw.Layers(j).a).UnitWeightTotal
+                    stressYw = (yLower - Pw.Layers(j + 1).EL) * grounds(Pw.Layers(j).SoilTypeIndex).UnitWeightTotal
                     yLower = Pw.Layers(j + 1).EL
                 Next j
-                stressYw += (yLower - ytt) * grounds(Pw.Layers(j).a).UnitWeightTotal
+                stressYw += (yLower - ytt) * grounds(Pw.Layers(j).SoilTypeIndex).UnitWeightTotal
             Else
-                stressYw = (yW_at_x - ytt) * grounds(Pw.Layers(vt3).a).UnitWeightTotal
+                stressYw = (yW_at_x - ytt) * grounds(Pw.Layers(vt3).SoilTypeIndex).UnitWeightTotal
             End If
         End If
 

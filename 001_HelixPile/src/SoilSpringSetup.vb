@@ -26,8 +26,8 @@ Partial Module SoilSpringSetup
             ' With no layers counted, every node takes the ratio of Layers(1) on both sides.
             Case 0
                 For i = 1 To nd
-                    wall.PressureAu(i) = soils(boring.Layers(c1).a).PoissonRatio
-                    wall.PressureAv(i) = soils(boring.Layers(c1).a).PoissonRatio
+                    wall.PressureAu(i) = soils(boring.Layers(c1).SoilTypeIndex).PoissonRatio
+                    wall.PressureAv(i) = soils(boring.Layers(c1).SoilTypeIndex).PoissonRatio
                 Next
             ' The layer index only moves forward, by at most one layer per node, so nodes must run
             ' from top to bottom. If a node passes two layer tops at once, it is assigned one
@@ -52,7 +52,7 @@ Partial Module SoilSpringSetup
                     ' been passed.
                     c1 = Min(c1, nL)
                     ' The active side fills PressureAv and the passive side fills PressureAu.
-                    wall.PressureAv(i) = soils(boring.Layers(c1).a).PoissonRatio
+                    wall.PressureAv(i) = soils(boring.Layers(c1).SoilTypeIndex).PoissonRatio
                 Next
 
                 'WORK ON THE PASSIVE SIDE
@@ -65,7 +65,7 @@ Partial Module SoilSpringSetup
                         End If
                     End If
                     c1 = Min(c1, nL)
-                    wall.PressureAu(i) = soils(boring.Layers(c1).a).PoissonRatio
+                    wall.PressureAu(i) = soils(boring.Layers(c1).SoilTypeIndex).PoissonRatio
                 Next
         End Select
 

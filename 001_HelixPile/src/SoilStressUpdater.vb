@@ -440,7 +440,7 @@ Friend Module SoilStressUpdater
                     Dim TempCol As New SoilElement
                     ' LayerIndex is an index into ELs, not into the boring's layer list. Later
                     ' lookups use it as ELs(LayerIndex).
-                    TempCol.LayerIndex = SoilCol.Layers(SoilNtv).a
+                    TempCol.LayerIndex = SoilCol.Layers(SoilNtv).SoilTypeIndex
                     TempCol.TopElevation = ELTop - (x - BinaryResources.GetInt(0)) * ELstep
                     TempCol.BottomElevation = TempCol.TopElevation - ELstep
                     TempCol.Depth = BinaryResources.GetDouble(17) * (TempCol.BottomElevation + TempCol.TopElevation)
@@ -496,7 +496,7 @@ Friend Module SoilStressUpdater
                             Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                             ' A point outside every boring layer receives no contribution.
                             If SoilNtv >= BinaryResources.GetInt(0) Then
-                                Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                 Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                 Dim q As Double = f.Load / f.Area
                                 Dim ZDeep As Double = f.PosZ - z1
@@ -510,7 +510,7 @@ Friend Module SoilStressUpdater
                         If f.PosZ > z1 Then
                             Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                             If SoilNtv >= BinaryResources.GetInt(0) Then
-                                Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                 Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                 tempELstress = StressSolutions.Point_Load_Mindlin_Sz_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(8))
                                 ' When fr0 is set, each Mindlin contribution is floored at the
@@ -541,7 +541,7 @@ Friend Module SoilStressUpdater
                         For Each f As PointLoad In PointLoads
                             Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                             If SoilNtv >= BinaryResources.GetInt(0) Then
-                                Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                 Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                 tempELstress = StressSolutions.Rect_Load_Sx3D(f.Load, f.PosZ - z1, f.SpacingX, f.SpacingY, f.PosX, f.PosY, x1, y1, CBool(BinaryResources.GetInt(0)))
                                 IncSd = IncSd + tempELstress
@@ -552,7 +552,7 @@ Friend Module SoilStressUpdater
                             If f.PosZ > z1 And If(f.PosX - BinaryResources.GetDouble(17) * f.SpacingX <= x1, 0, 1) = BinaryResources.GetInt(1) Then
                                 Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                                 If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Rect_Load_Sx3D(f.Load, f.PosZ - z1, f.SpacingX, f.SpacingY, f.PosX, f.PosY, x1, y1, CBool(BinaryResources.GetInt(0)))
                                     IncSd = IncSd + tempELstress
@@ -564,7 +564,7 @@ Friend Module SoilStressUpdater
                             If f.PosZ > z1 And If(f.PosX + f.SpacingX * BinaryResources.GetDouble(17) >= x1, 0, 1) = BinaryResources.GetInt(1) Then
                                 Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                                 If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Rect_Load_Sx3D(f.Load, f.PosZ - z1, f.SpacingX, f.SpacingY, f.PosX, f.PosY, x1, y1, CBool(BinaryResources.GetInt(0)))
                                     IncSd = IncSd + tempELstress
@@ -578,7 +578,7 @@ Friend Module SoilStressUpdater
                             If f.PosZ > z1 Then
                                 Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                                 If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Point_Load_Mindlin_Sx_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(8))
                                     IncSd = IncSd + tempELstress
@@ -590,7 +590,7 @@ Friend Module SoilStressUpdater
                             If f.PosZ > z1 And If(f.PosX <= x1, 0, 1) = BinaryResources.GetInt(1) Then
                                 Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                                 If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Point_Load_Mindlin_Sx_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(8))
                                     IncSd = IncSd + tempELstress
@@ -602,7 +602,7 @@ Friend Module SoilStressUpdater
                             If f.PosZ > z1 And If(f.PosX >= x1, 0, 1) = BinaryResources.GetInt(1) Then
                                 Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                                 If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Point_Load_Mindlin_Sx_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(8))
                                     IncSd = IncSd + tempELstress
@@ -625,7 +625,7 @@ Friend Module SoilStressUpdater
                         For Each f As PointLoad In PointLoads
                             Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                             If SoilNtv >= BinaryResources.GetInt(0) Then
-                                Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                 Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                 tempELstress = StressSolutions.Rect_Load_Sy3D(f.Load, f.PosZ - z1, f.SpacingX, f.SpacingY, f.PosX, f.PosY, x1, y1, CBool(BinaryResources.GetInt(0)))
                                 IncSd = IncSd + tempELstress
@@ -636,7 +636,7 @@ Friend Module SoilStressUpdater
                             If f.PosZ > z1 And If(f.PosY - BinaryResources.GetDouble(17) * f.SpacingY <= y1, 0, 1) = BinaryResources.GetInt(1) Then
                                 Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                                 If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Rect_Load_Sy3D(f.Load, f.PosZ - z1, f.SpacingX, f.SpacingY, f.PosX, f.PosY, x1, y1, CBool(BinaryResources.GetInt(0)))
                                     IncSd = IncSd + tempELstress
@@ -648,7 +648,7 @@ Friend Module SoilStressUpdater
                             If f.PosZ > z1 And If(f.PosY + f.SpacingY * BinaryResources.GetDouble(17) >= y1, 0, 1) = BinaryResources.GetInt(1) Then
                                 Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                                 If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Rect_Load_Sy3D(f.Load, f.PosZ - z1, f.SpacingX, f.SpacingY, f.PosX, f.PosY, x1, y1, CBool(BinaryResources.GetInt(0)))
                                     IncSd = IncSd + tempELstress
@@ -662,7 +662,7 @@ Friend Module SoilStressUpdater
                             If f.PosZ > z1 Then
                                 Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                                 If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     ' σy comes from the σx solution by swapping the x and y
                                     ' coordinates of both the load and the point.
@@ -676,7 +676,7 @@ Friend Module SoilStressUpdater
                             If f.PosZ > z1 And If(f.PosY <= y1, 0, 1) = BinaryResources.GetInt(1) Then
                                 Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                                 If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Point_Load_Mindlin_Sx_3D(f.Load, Gamma_PW, f.PosY, f.PosX, f.PosZ, y1, x1, z1, Eudeep, BinaryResources.GetDouble(12))
                                     IncSd = IncSd + tempELstress
@@ -688,7 +688,7 @@ Friend Module SoilStressUpdater
                             If f.PosZ > z1 And If(f.PosY >= y1, 0, 1) = BinaryResources.GetInt(1) Then
                                 Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                                 If SoilNtv >= BinaryResources.GetInt(0) Then
-                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                                    Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                                     Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                                     tempELstress = StressSolutions.Point_Load_Mindlin_Sx_3D(f.Load, Gamma_PW, f.PosY, f.PosX, f.PosZ, y1, x1, z1, Eudeep, BinaryResources.GetDouble(12))
                                     IncSd = IncSd + tempELstress
@@ -712,7 +712,7 @@ Friend Module SoilStressUpdater
                 If f.PosZ > z1 Then
                     Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                     If SoilNtv >= BinaryResources.GetInt(0) Then
-                        Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                        Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                         Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                         Dim tempELstress As Double = StressSolutions.Point_Load_Mindlin_Txy_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(12))
                         IncSd = IncSd + tempELstress
@@ -730,7 +730,7 @@ Friend Module SoilStressUpdater
                 If f.PosZ > z1 Then
                     Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                     If SoilNtv >= BinaryResources.GetInt(0) Then
-                        Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                        Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                         Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                         Dim tempELstress As Double = StressSolutions.Point_Load_Mindlin_Tyz_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(12))
                         IncSd = IncSd + tempELstress
@@ -748,7 +748,7 @@ Friend Module SoilStressUpdater
                 If f.PosZ > z1 Then
                     Dim SoilNtv As Integer = SVE_col.LayerIndexAtEL(z1)
                     If SoilNtv >= BinaryResources.GetInt(0) Then
-                        Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).a
+                        Dim SoilCalced As Integer = SVE_col.Layers(SoilNtv).SoilTypeIndex
                         Dim Eudeep As Double = ELs(SoilCalced).PoissonRatio
                         Dim tempELstress As Double = StressSolutions.Point_Load_Mindlin_Tzx_3D(f.Load, Gamma_PW, f.PosX, f.PosY, f.PosZ, x1, y1, z1, Eudeep, BinaryResources.GetDouble(12))
                         IncSd = IncSd + tempELstress

@@ -568,7 +568,7 @@ Module StageListHelpers
                 Drive_TwoStep_RM1 = BinaryResources.GetDouble(498)
                 Drive_TwoStep_RM2 = BinaryResources.GetDouble(499)
             Else
-                ConversionRAT = UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(project.ProjectInfo.UnitSystem - 1).S
+                ConversionRAT = UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(project.ProjectInfo.UnitSystem - 1).SectionModulus
                 Drive_TwoStep_RM1 = System.Math.Round(BinaryResources.GetDouble(500) * ConversionRAT, 2)
                 Drive_TwoStep_RM2 = System.Math.Round(BinaryResources.GetDouble(501) * ConversionRAT, 2)
             End If

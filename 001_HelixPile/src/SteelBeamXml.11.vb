@@ -329,12 +329,12 @@ Partial Module SteelBeamXml
             Sect.Ixx = Round(Sect.Ixx, StandardUnitSys.r)
             Sect.Iyy = Round(Sect.Iyy, StandardUnitSys.r)
             Sect.J = Round(Sect.J, StandardUnitSys.r)
-            Sect.Sxx = Round(Sect.Sxx, StandardUnitSys.s)
-            Sect.Syy = Round(Sect.Syy, StandardUnitSys.s)
-            Sect.Zxx = Round(Sect.Zxx, StandardUnitSys.s)
-            Sect.Zyy = Round(Sect.Zyy, StandardUnitSys.s)
+            Sect.Sxx = Round(Sect.Sxx, StandardUnitSys.Code11)
+            Sect.Syy = Round(Sect.Syy, StandardUnitSys.Code11)
+            Sect.Zxx = Round(Sect.Zxx, StandardUnitSys.Code11)
+            Sect.Zyy = Round(Sect.Zyy, StandardUnitSys.Code11)
             Sect.W = Round(Sect.W, StandardUnitSys.t)
-            Sect.E = Round(Sect.E, StandardUnitSys.l)
+            Sect.E = Round(Sect.E, StandardUnitSys.Code4)
         End If
     End Sub
 

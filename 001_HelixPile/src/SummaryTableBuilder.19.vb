@@ -279,7 +279,7 @@ Partial Module SummaryTableBuilder
 
             Else
 
-                Dim unitFactor As Double = UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).S
+                Dim unitFactor As Double = UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(CountryLookup.GeneralInfo.UnitSystem - 1).SectionModulus
 
                 stages(i).Drive_TwoStep_RM1 = Math.Round(18 * unitFactor, 3)
                 stages(i).Drive_TwoStep_RM2 = Math.Round(36 * unitFactor, 3)

@@ -93,7 +93,7 @@ Partial Module SummaryTableBuilder
                             ' soil type. If no layer matches, use_bond stays False and the
                             ' free-length formula is used.
                             For j = 1 To SPT.Nlayers
-                                If Soils(SPT.Layers(j).Soil).SoilType = BinaryResources.GetInt(16) Then
+                                If Soils(SPT.Layers(j).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) Then
                                     bond_elev = SPT.Layers(j).EL
                                     use_bond = True
                                     Exit For

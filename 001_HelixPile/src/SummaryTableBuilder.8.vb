@@ -96,7 +96,7 @@ Partial Module SummaryTableBuilder
                     B.AddLine(xendAUX, yendAUX, xendAUX, Ho1)
                     B.AddLine(xendAUX, Ho1, xstartAUX, Ho1)
                     B.AddLine(xstartAUX, Ho1, xstartAUX, ystartAUX)
-                    br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(nl).a).Color
+                    br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(nl).SoilTypeIndex).Color
                     If fill Then
                         br.Color = Color.FromArgb(Tr, br.Color.R, br.Color.G, br.Color.B)
                     End If
@@ -135,7 +135,7 @@ Partial Module SummaryTableBuilder
                             B.AddLine(xendAUX, Ho1, xendAUX, rotx1)
                             B.AddLine(xendAUX, rotx1, xstartAUX, rotx1)
                             B.AddLine(xstartAUX, rotx1, xstartAUX, Ho1)
-                            br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).a).Color
+                            br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).SoilTypeIndex).Color
                             If fill Then
                                 br.Color = Color.FromArgb(Tr, br.Color.R, br.Color.G, br.Color.B)
                             End If
@@ -151,7 +151,7 @@ Partial Module SummaryTableBuilder
                                 B.AddLine(xendAUX, Ho1, xendAUX, rotx1)
                                 B.AddLine(xendAUX, rotx1, xstartAUX, rotx1)
                                 B.AddLine(xstartAUX, rotx1, xstartAUX, Ho1)
-                                br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).a).Color
+                                br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).SoilTypeIndex).Color
                                 If fill Then
                                     br.Color = Color.FromArgb(Tr, br.Color.R, br.Color.G, br.Color.B)
                                 End If
@@ -167,7 +167,7 @@ Partial Module SummaryTableBuilder
                                 B.AddLine(rotX0, Ho1, xendAUX, Ho1)
                                 B.AddLine(xendAUX, Ho1, xendAUX, rotx1)
                                 B.AddLine(xendAUX, rotx1, rotX2, rotx1)
-                                br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).a).Color
+                                br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).SoilTypeIndex).Color
                                 If fill Then
                                     br.Color = Color.FromArgb(Tr, br.Color.R, br.Color.G, br.Color.B)
                                 End If
@@ -180,7 +180,7 @@ Partial Module SummaryTableBuilder
                                 B.AddLine(rotX2, rotx1, xendAUX, yendAUX)
                                 B.AddLine(xendAUX, yendAUX, xendAUX, rotx1)
                                 B.AddLine(xendAUX, rotx1, rotX2, rotx1)
-                                br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).a).Color
+                                br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).SoilTypeIndex).Color
                                 If fill Then
                                     br.Color = Color.FromArgb(Tr, br.Color.R, br.Color.G, br.Color.B)
                                 End If
@@ -209,7 +209,7 @@ Partial Module SummaryTableBuilder
                             B.AddLine(xendAUX, yendAUX, xendAUX, rotx1)
                             B.AddLine(xendAUX, rotx1, xstartAUX, rotx1)
                             B.AddLine(xstartAUX, rotx1, xstartAUX, ystartAUX)
-                            br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).a).Color
+                            br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).SoilTypeIndex).Color
                             If fill Then
                                 br.Color = Color.FromArgb(Tr, br.Color.R, br.Color.G, br.Color.B)
                             End If
@@ -226,7 +226,7 @@ Partial Module SummaryTableBuilder
                                 B.AddLine(xendAUX, yendAUX, xendAUX, rotx1)
                                 B.AddLine(xendAUX, rotx1, xstartAUX, rotx1)
                                 B.AddLine(xstartAUX, rotx1, xstartAUX, Ho1)
-                                br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).a).Color
+                                br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).SoilTypeIndex).Color
                                 If fill Then
                                     br.Color = Color.FromArgb(Tr, br.Color.R, br.Color.G, br.Color.B)
                                 End If
@@ -242,7 +242,7 @@ Partial Module SummaryTableBuilder
                                 B.AddLine(rotX0, Ho1, rotX2, rotx1)
                                 B.AddLine(rotX2, rotx1, xstartAUX, rotx1)
                                 B.AddLine(xstartAUX, rotx1, xstartAUX, Ho1)
-                                br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).a).Color
+                                br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).SoilTypeIndex).Color
                                 If fill Then
                                     br.Color = Color.FromArgb(Tr, br.Color.R, br.Color.G, br.Color.B)
                                 End If
@@ -255,7 +255,7 @@ Partial Module SummaryTableBuilder
                                 B.AddLine(xstartAUX, ystartAUX, rotX2, rotx1)
                                 B.AddLine(rotX2, rotx1, xstartAUX, rotx1)
                                 B.AddLine(xstartAUX, rotx1, xstartAUX, ystartAUX)
-                                br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).a).Color
+                                br.Color = Bi.Sleeves(Bi.Borings(ext).Layers(j).SoilTypeIndex).Color
                                 If fill Then
                                     br.Color = Color.FromArgb(Tr, br.Color.R, br.Color.G, br.Color.B)
                                 End If

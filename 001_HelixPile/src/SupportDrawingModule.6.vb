@@ -23,7 +23,7 @@ Partial Module SupportDrawingModule
                 g.DrawString(t, fs, bval, colw + w / BinaryResources.GetDouble(11) - t.Length * BinaryResources.GetDouble(100), rowb2 - BinaryResources.GetInt(26))
                 For s As Integer = BinaryResources.GetInt(0) To Nstrati Step BinaryResources.GetInt(0)
                     roww = CInt(y + (settings.Ymax - boring.Layers(s).EL) * pipp)
-                    b.Color = soilslist(boring.Layers(s).a).Color
+                    b.Color = soilslist(boring.Layers(s).SoilTypeIndex).Color
                     If transparency Then b.Color = Color.FromArgb(alpha, b.Color.R, b.Color.G, b.Color.B)
                     If s < Nstrati Then
                         altint = CInt(Math.Max(BinaryResources.GetDouble(8), (boring.Layers(s).EL - boring.Layers(s + BinaryResources.GetInt(0)).EL) * pipp))
@@ -38,7 +38,7 @@ Partial Module SupportDrawingModule
                     g.FillRectangle(b, colw, roww, w, altint)
                     g.DrawRectangle(p, colw, roww, w, altint)
                     Dim st As String = ""
-                    If soilslist(boring.Layers(s).a).SoilType = BinaryResources.GetInt(0) Then
+                    If soilslist(boring.Layers(s).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                         Select Case Pr.Walls(BinaryResources.GetInt(1)).Stages(analysismode).UndrainedAnalysis
                             Case 0
                                 st = TextDecoder.Decode("", 58780)
@@ -46,43 +46,43 @@ Partial Module SupportDrawingModule
                                 st = TextDecoder.Decode("", 61052)
                             Case 2
                                 st = TextDecoder.Decode("", 58780)
-                                If soilslist(boring.Layers(s).a).IsUndrained Then
+                                If soilslist(boring.Layers(s).SoilTypeIndex).IsUndrained Then
                                     st = TextDecoder.Decode("", 61052)
                                 End If
                         End Select
                     End If
 
-                    t = soilslist(boring.Layers(s).a).Name & st
+                    t = soilslist(boring.Layers(s).SoilTypeIndex).Name & st
 
                     g.DrawString(t, fs, bval, colw + w / BinaryResources.GetDouble(11) - t.Length * BinaryResources.GetInt(2), roww + altint / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(15))
                     If UnitConversions.HasUnsavedChanges Then
 
-                        Dim c As Double = Math.Round(soilslist(boring.Layers(s).a).Cohesion, BinaryResources.GetInt(1))
-                        Dim FR As Double = Math.Round(soilslist(boring.Layers(s).a).FrictionAngle, BinaryResources.GetInt(3))
+                        Dim c As Double = Math.Round(soilslist(boring.Layers(s).SoilTypeIndex).Cohesion, BinaryResources.GetInt(1))
+                        Dim FR As Double = Math.Round(soilslist(boring.Layers(s).SoilTypeIndex).FrictionAngle, BinaryResources.GetInt(3))
                         st = TextDecoder.Decode("", 60258)
-                        If soilslist(boring.Layers(s).a).SoilType = BinaryResources.GetInt(0) Then
+                        If soilslist(boring.Layers(s).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                             Select Case Pr.Walls(BinaryResources.GetInt(1)).Stages(analysismode).UndrainedAnalysis
                                 Case 0
                                     st = TextDecoder.Decode("", 57818)
-                                    c = soilslist(boring.Layers(s).a).Cohesion
-                                    FR = soilslist(boring.Layers(s).a).FrictionAngle
+                                    c = soilslist(boring.Layers(s).SoilTypeIndex).Cohesion
+                                    FR = soilslist(boring.Layers(s).SoilTypeIndex).FrictionAngle
                                 Case 1
 
 
                                     st = TextDecoder.Decode("", 59947)
-                                    c = soilslist(boring.Layers(s).a).UndrainedShearStrength
+                                    c = soilslist(boring.Layers(s).SoilTypeIndex).UndrainedShearStrength
                                     FR = BinaryResources.GetDouble(8)
                                 Case 2
 
                                     st = TextDecoder.Decode("", 57988)
-                                    c = soilslist(boring.Layers(s).a).UndrainedShearStrength
-                                    If soilslist(boring.Layers(s).a).IsUndrained Then
+                                    c = soilslist(boring.Layers(s).SoilTypeIndex).UndrainedShearStrength
+                                    If soilslist(boring.Layers(s).SoilTypeIndex).IsUndrained Then
                                         FR = BinaryResources.GetDouble(8)
                                     End If
 
                             End Select
                         End If
-                        t = TextDecoder.Decode("", 60503) & Math.Round(soilslist(boring.Layers(s).a).UnitWeightTotal, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 58778) & Pr.ProjectInfo.e & TextDecoder.Decode("", 60679) & st & Math.Round(c, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 58778) & Pr.ProjectInfo.f
+                        t = TextDecoder.Decode("", 60503) & Math.Round(soilslist(boring.Layers(s).SoilTypeIndex).UnitWeightTotal, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 58778) & Pr.ProjectInfo.e & TextDecoder.Decode("", 60679) & st & Math.Round(c, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 58778) & Pr.ProjectInfo.f
                         If UnitConversions.StageCount <> BinaryResources.GetInt(0) Then
                             t = t & TextDecoder.Decode("", 60882) & FR & TextDecoder.Decode("", 63366)
 
@@ -96,20 +96,20 @@ Partial Module SupportDrawingModule
 
                             Dim rr As String = TextDecoder.Decode("", 58778)
 
-                            Select Case soilslist(boring.Layers(s).a).Model
+                            Select Case soilslist(boring.Layers(s).SoilTypeIndex).Model
                                 Case 0
-                                    rr = TextDecoder.Decode("", 58835) & Math.Round(soilslist(boring.Layers(s).a).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 58778) & Pr.ProjectInfo.c & TextDecoder.Decode("", 61299) & Math.Round(soilslist(boring.Layers(s).a).EurRatio, BinaryResources.GetInt(0))
+                                    rr = TextDecoder.Decode("", 58835) & Math.Round(soilslist(boring.Layers(s).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 58778) & Pr.ProjectInfo.c & TextDecoder.Decode("", 61299) & Math.Round(soilslist(boring.Layers(s).SoilTypeIndex).EurRatio, BinaryResources.GetInt(0))
                                 Case 1
-                                    rr = TextDecoder.Decode("", 58835) & Math.Round(soilslist(boring.Layers(s).a).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 58778) & Pr.ProjectInfo.c & TextDecoder.Decode("", 58029) & Math.Round(soilslist(boring.Layers(s).a).EurRatio, BinaryResources.GetInt(0)) & TextDecoder.Decode("", 59410) & Math.Round(soilslist(boring.Layers(s).a).ModulusExponent, BinaryResources.GetInt(2))
+                                    rr = TextDecoder.Decode("", 58835) & Math.Round(soilslist(boring.Layers(s).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 58778) & Pr.ProjectInfo.c & TextDecoder.Decode("", 58029) & Math.Round(soilslist(boring.Layers(s).SoilTypeIndex).EurRatio, BinaryResources.GetInt(0)) & TextDecoder.Decode("", 59410) & Math.Round(soilslist(boring.Layers(s).SoilTypeIndex).ModulusExponent, BinaryResources.GetInt(2))
                                 Case 2
-                                    rr = TextDecoder.Decode("", 61674) & Math.Round(soilslist(boring.Layers(s).a).InterfaceFriction, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 58778) & Pr.ProjectInfo.b & TextDecoder.Decode("", 58740) & Pr.ProjectInfo.pan & TextDecoder.Decode("", 59655) & Math.Round(soilslist(boring.Layers(s).a).rkur, BinaryResources.GetInt(0))
+                                    rr = TextDecoder.Decode("", 61674) & Math.Round(soilslist(boring.Layers(s).SoilTypeIndex).InterfaceFriction, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 58778) & Pr.ProjectInfo.b & TextDecoder.Decode("", 58740) & Pr.ProjectInfo.pan & TextDecoder.Decode("", 59655) & Math.Round(soilslist(boring.Layers(s).SoilTypeIndex).rkur, BinaryResources.GetInt(0))
                                 Case 3
-                                    rr = TextDecoder.Decode("", 63074) & Math.Round(soilslist(boring.Layers(s).a).Eu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 58778) & Pr.ProjectInfo.c
+                                    rr = TextDecoder.Decode("", 63074) & Math.Round(soilslist(boring.Layers(s).SoilTypeIndex).Eu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 58778) & Pr.ProjectInfo.c
                             End Select
                             g.DrawString(rr, fs2, bval, colw + w / BinaryResources.GetDouble(11) - rr.Length * BinaryResources.GetDouble(101), roww + BinaryResources.GetInt(21) + altint / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(15) + fs2.Size + BinaryResources.GetDouble(15))
                         End If
                         Try
-                            t = SoilChangeFunctions.RETURN_SoilChangeString(Pr.SoilChanges, boring.Layers(s).a, analysismode, Pr.ProjectInfo.UnitSystem, soilslist, s, boring, Pr.ProjectInfo)
+                            t = SoilChangeFunctions.RETURN_SoilChangeString(Pr.SoilChanges, boring.Layers(s).SoilTypeIndex, analysismode, Pr.ProjectInfo.UnitSystem, soilslist, s, boring, Pr.ProjectInfo)
                             If t <> "" Then g.DrawString(t, fs2, bval, colw + BinaryResources.GetInt(45), roww + BinaryResources.GetInt(3))
                         Catch ex As Exception
 

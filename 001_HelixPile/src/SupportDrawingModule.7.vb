@@ -66,59 +66,59 @@ Partial Module SupportDrawingModule
                 YC = CInt(Math.Abs(InputSoilProfilesLimits.Ymax - InputSoilProfilesLimits.Ymin) * y0 + TopY)
                 X = CInt(LeftX)
                 For i = BinaryResources.GetInt(0) To totLayers Step BinaryResources.GetInt(0)
-                    curCu = Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).Cohesion, BoringTableSigDigits - BinaryResources.GetInt(0))
-                    curPhi = Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).FrictionAngle, BinaryResources.GetInt(3))
+                    curCu = Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).Cohesion, BoringTableSigDigits - BinaryResources.GetInt(0))
+                    curPhi = Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).FrictionAngle, BinaryResources.GetInt(3))
                     ps = TextDecoder.Decode("", 62524)
                     sDrainage(i) = ""
                     Dim SuFlag As String = ""
-                    If theLayers(BoringSection.Layers(i).LayerIndex).SoilType = BinaryResources.GetInt(0) Then
+                    If theLayers(BoringSection.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                         Select Case plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis
                             Case 0
                                 ps = TextDecoder.Decode("", 60113)
-                                curCu = theLayers(BoringSection.Layers(i).LayerIndex).Cohesion
-                                curPhi = theLayers(BoringSection.Layers(i).LayerIndex).FrictionAngle
+                                curCu = theLayers(BoringSection.Layers(i).SoilTypeIndex).Cohesion
+                                curPhi = theLayers(BoringSection.Layers(i).SoilTypeIndex).FrictionAngle
                                 If ShowStiffness And plListIn.UseSprings Then
                                     curCu = BinaryResources.GetDouble(8)
-                                    curPhi = theLayers(BoringSection.Layers(i).LayerIndex).ConstantVolumeFrictionAngle
+                                    curPhi = theLayers(BoringSection.Layers(i).SoilTypeIndex).ConstantVolumeFrictionAngle
                                     SuFlag = TextDecoder.Decode("", 61134)
                                 End If
                                 sDrainage(i) = TextDecoder.Decode("", 59018)
                             Case 1
                                 ps = TextDecoder.Decode("", 61104) & theText2 & TextDecoder.Decode("", 60037)
-                                curCu = theLayers(BoringSection.Layers(i).LayerIndex).UndrainedShearStrength
+                                curCu = theLayers(BoringSection.Layers(i).SoilTypeIndex).UndrainedShearStrength
                                 curPhi = BinaryResources.GetDouble(8)
                                 sDrainage(i) = TextDecoder.Decode("", 62407)
                             Case 2
                                 ps = TextDecoder.Decode("", 61104) & theText2 & TextDecoder.Decode("", 60037)
-                                curCu = theLayers(BoringSection.Layers(i).LayerIndex).UndrainedShearStrength
-                                If theLayers(BoringSection.Layers(i).LayerIndex).IsUndrained Then
+                                curCu = theLayers(BoringSection.Layers(i).SoilTypeIndex).UndrainedShearStrength
+                                If theLayers(BoringSection.Layers(i).SoilTypeIndex).IsUndrained Then
                                     curPhi = BinaryResources.GetDouble(8)
                                     sDrainage(i) = TextDecoder.Decode("", 62407)
                                 Else
                                     sDrainage(i) = TextDecoder.Decode("", 59018)
                                     ps = TextDecoder.Decode("", 60113)
-                                    curCu = theLayers(BoringSection.Layers(i).LayerIndex).Cohesion
+                                    curCu = theLayers(BoringSection.Layers(i).SoilTypeIndex).Cohesion
                                     If ShowStiffness And plListIn.UseSprings Then
                                         curCu = BinaryResources.GetDouble(8)
-                                        curPhi = theLayers(BoringSection.Layers(i).LayerIndex).ConstantVolumeFrictionAngle
+                                        curPhi = theLayers(BoringSection.Layers(i).SoilTypeIndex).ConstantVolumeFrictionAngle
                                         SuFlag = TextDecoder.Decode("", 61134)
                                     End If
                                 End If
                             Case 3
                                 ps = TextDecoder.Decode("", 61104) & theText2 & TextDecoder.Decode("", 60037)
-                                curCu = theLayers(BoringSection.Layers(i).LayerIndex).UndrainedShearStrength
-                                curPhi = theLayers(BoringSection.Layers(i).LayerIndex).FRu
+                                curCu = theLayers(BoringSection.Layers(i).SoilTypeIndex).UndrainedShearStrength
+                                curPhi = theLayers(BoringSection.Layers(i).SoilTypeIndex).FRu
                                 SuFlag = TextDecoder.Decode("", 63359)
                         End Select
                     End If
-                    sst(i) = TextDecoder.Decode("", 61037) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).UnitWeightTotal, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.UnitWeightUnit
+                    sst(i) = TextDecoder.Decode("", 61037) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).UnitWeightTotal, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.UnitWeightUnit
                     If curCu > BinaryResources.GetDouble(8) Then
                         scu(i) = ps & Math.Round(curCu, BoringTableSigDigits) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.StressUnit
-                        If Not UseSpringsFlag AndAlso (theLayers(BoringSection.Layers(i).LayerIndex).SoilType = BinaryResources.GetInt(0) And ps.StartsWith(TextDecoder.Decode("", 61104))) Then
+                        If Not UseSpringsFlag AndAlso (theLayers(BoringSection.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) And ps.StartsWith(TextDecoder.Decode("", 61104))) Then
                             If plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis <> BinaryResources.GetInt(2) Then
-                                If theLayers(BoringSection.Layers(i).LayerIndex).UseClaySVEslope Then
-                                    curCu = theLayers(BoringSection.Layers(i).LayerIndex).SuStart
-                                    scu(i) = ps & Math.Round(curCu, BoringTableSigDigits) & plListIn.ProjectInfo.StressUnit & TextDecoder.Decode("", 57602) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).fClaySVEslope, BinaryResources.GetInt(2)) & GeometryHelpers.ConfigTextFour & TextDecoder.Decode("", 58523) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).UndrainedShearStrength, BoringTableSigDigits) & plListIn.ProjectInfo.StressUnit
+                                If theLayers(BoringSection.Layers(i).SoilTypeIndex).UseClaySVEslope Then
+                                    curCu = theLayers(BoringSection.Layers(i).SoilTypeIndex).SuStart
+                                    scu(i) = ps & Math.Round(curCu, BoringTableSigDigits) & plListIn.ProjectInfo.StressUnit & TextDecoder.Decode("", 57602) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).fClaySVEslope, BinaryResources.GetInt(2)) & GeometryHelpers.ConfigTextFour & TextDecoder.Decode("", 58523) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).UndrainedShearStrength, BoringTableSigDigits) & plListIn.ProjectInfo.StressUnit
                                 End If
                             End If
                         End If
@@ -129,10 +129,10 @@ Partial Module SupportDrawingModule
                         sphi(i) = TextDecoder.Decode("", 58891) & SuFlag & TextDecoder.Decode("", 60037) & Math.Round(curPhi, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 63579)
                     End If
 
-                    Width = CInt(Math.Max(Width, oGraphics.MeasureString(theLayers(BoringSection.Layers(i).LayerIndex).Name, SectionTitleFont).Width))
+                    Width = CInt(Math.Max(Width, oGraphics.MeasureString(theLayers(BoringSection.Layers(i).SoilTypeIndex).Name, SectionTitleFont).Width))
                     Width = CInt(Math.Max(Width, oGraphics.MeasureString(sst(i), PropertyFont).Width))
-                    If theLayers(BoringSection.Layers(i).LayerIndex).SoilType = BinaryResources.GetInt(16) AndAlso theLayers(BoringSection.Layers(i).LayerIndex).RockStrengthModel >= BinaryResources.GetInt(0) Then
-                        Width = CInt(Math.Max(Width, oGraphics.MeasureString(GeometryHelpers.ConfigTextFour & TextDecoder.Decode("", 57539) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).IntactStrength, BinaryResources.GetInt(3)) & plListIn.ProjectInfo.ModulusUnit, PropertyFont).Width))
+                    If theLayers(BoringSection.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) AndAlso theLayers(BoringSection.Layers(i).SoilTypeIndex).RockStrengthModel >= BinaryResources.GetInt(0) Then
+                        Width = CInt(Math.Max(Width, oGraphics.MeasureString(GeometryHelpers.ConfigTextFour & TextDecoder.Decode("", 57539) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).IntactStrength, BinaryResources.GetInt(3)) & plListIn.ProjectInfo.ModulusUnit, PropertyFont).Width))
                     End If
                     cu(i) = curCu
                     PHI(i) = curPhi
@@ -154,47 +154,47 @@ Partial Module SupportDrawingModule
                     If ShowMaterials And ShowStiffness Then
                         DepthText(i) += fSizeProperty
                         If plListIn.UseSprings Then
-                            Select Case theLayers(BoringSection.Layers(i).LayerIndex).Model
+                            Select Case theLayers(BoringSection.Layers(i).SoilTypeIndex).Model
                                 Case 0
-                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 61113) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).EurRatio, BinaryResources.GetInt(0))
+                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 61113) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).EurRatio, BinaryResources.GetInt(0))
                                 Case 1
-                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 62632) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).EurRatio, BinaryResources.GetInt(0)) & TextDecoder.Decode("", 58097) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ModulusExponent, BinaryResources.GetInt(2))
+                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 62632) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).EurRatio, BinaryResources.GetInt(0)) & TextDecoder.Decode("", 58097) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ModulusExponent, BinaryResources.GetInt(2))
                                 Case 2
-                                    sMat(i) = TextDecoder.Decode("", 59988) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).InterfaceFriction, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.SubgradeUnit & TextDecoder.Decode("", 57528) & plListIn.ProjectInfo.LengthUnit & TextDecoder.Decode("", 58028) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).rkur, BinaryResources.GetInt(0))
+                                    sMat(i) = TextDecoder.Decode("", 59988) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).InterfaceFriction, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.SubgradeUnit & TextDecoder.Decode("", 57528) & plListIn.ProjectInfo.LengthUnit & TextDecoder.Decode("", 58028) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).rkur, BinaryResources.GetInt(0))
                                 Case 3
-                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 57797) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ShearModulusG0, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 61950) & GeometryHelpers.ConfigTextNine & TextDecoder.Decode("", 63300) & theLayers(BoringSection.Layers(i).LayerIndex).Gamma70 & TextDecoder.Decode("", 62632) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).EurRatio, BinaryResources.GetInt(0)) & TextDecoder.Decode("", 58097) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ModulusExponent, BinaryResources.GetInt(2))
+                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 57797) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ShearModulusG0, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 61950) & GeometryHelpers.ConfigTextNine & TextDecoder.Decode("", 63300) & theLayers(BoringSection.Layers(i).SoilTypeIndex).Gamma70 & TextDecoder.Decode("", 62632) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).EurRatio, BinaryResources.GetInt(0)) & TextDecoder.Decode("", 58097) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ModulusExponent, BinaryResources.GetInt(2))
                                 Case 4
-                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ElasticModulus, BinaryResources.GetInt(1))
+                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1))
                             End Select
                         End If
 
                         If plListIn.UseFE() Then
-                            Select Case theLayers(BoringSection.Layers(i).LayerIndex).Model
+                            Select Case theLayers(BoringSection.Layers(i).SoilTypeIndex).Model
                                 Case 0, 2
-                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit
+                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit
                                 Case 1
-                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 62632) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).EurRatio, BinaryResources.GetInt(0)) & TextDecoder.Decode("", 58097) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ModulusExponent, BinaryResources.GetInt(2))
+                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 62632) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).EurRatio, BinaryResources.GetInt(0)) & TextDecoder.Decode("", 58097) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ModulusExponent, BinaryResources.GetInt(2))
                                 Case 3
-                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 57797) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ShearModulusG0, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 61950) & GeometryHelpers.ConfigTextNine & TextDecoder.Decode("", 63300) & theLayers(BoringSection.Layers(i).LayerIndex).Gamma70 & TextDecoder.Decode("", 62632) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).EurRatio, BinaryResources.GetInt(0)) & TextDecoder.Decode("", 58097) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ModulusExponent, BinaryResources.GetInt(2))
+                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 57797) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ShearModulusG0, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit & TextDecoder.Decode("", 61950) & GeometryHelpers.ConfigTextNine & TextDecoder.Decode("", 63300) & theLayers(BoringSection.Layers(i).SoilTypeIndex).Gamma70 & TextDecoder.Decode("", 62632) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).EurRatio, BinaryResources.GetInt(0)) & TextDecoder.Decode("", 58097) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ModulusExponent, BinaryResources.GetInt(2))
                                 Case 4
-                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).ElasticModulus, BinaryResources.GetInt(1))
+                                    sMat(i) = TextDecoder.Decode("", 61006) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1))
                             End Select
                         End If
 
                         'Finally, display stiffness if control an elastoplastic spring was chosen
                         If plListIn.UseSprings And plListIn.ControlESP Then
-                            If (plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis < BinaryResources.GetInt(0)) = CBool(BinaryResources.GetInt(1)) And theLayers(BoringSection.Layers(i).LayerIndex).SoilType = BinaryResources.GetInt(0) Then
-                                If theLayers(BoringSection.Layers(i).LayerIndex).SimpleClayType = 0 Then
+                            If (plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis < BinaryResources.GetInt(0)) = CBool(BinaryResources.GetInt(1)) And theLayers(BoringSection.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
+                                If theLayers(BoringSection.Layers(i).SoilTypeIndex).SimpleClayType = 0 Then
                                     If plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis = BinaryResources.GetInt(0) Then
-                                        sMat(i) = TextDecoder.Decode("", 59202) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).Eu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit
-                                    ElseIf plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis = BinaryResources.GetInt(3) And theLayers(BoringSection.Layers(i).LayerIndex).IsUndrained Then
-                                        sMat(i) = TextDecoder.Decode("", 59202) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).Eu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit
+                                        sMat(i) = TextDecoder.Decode("", 59202) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).Eu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit
+                                    ElseIf plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis = BinaryResources.GetInt(3) And theLayers(BoringSection.Layers(i).SoilTypeIndex).IsUndrained Then
+                                        sMat(i) = TextDecoder.Decode("", 59202) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).Eu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.ModulusUnit
                                     End If
-                                ElseIf theLayers(BoringSection.Layers(i).LayerIndex).SimpleClayType = BinaryResources.GetInt(0) Then
+                                ElseIf theLayers(BoringSection.Layers(i).SoilTypeIndex).SimpleClayType = BinaryResources.GetInt(0) Then
                                     If plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis = BinaryResources.GetInt(0) Then
-                                        sMat(i) = TextDecoder.Decode("", 58308) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).Kwu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.SubgradeUnit & TextDecoder.Decode("", 57528) & plListIn.ProjectInfo.LengthUnit & TextDecoder.Decode("", 61729)
-                                    ElseIf plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis = BinaryResources.GetInt(3) And theLayers(BoringSection.Layers(i).LayerIndex).IsUndrained Then
-                                        sMat(i) = TextDecoder.Decode("", 58308) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).Kwu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.SubgradeUnit & TextDecoder.Decode("", 57528) & plListIn.ProjectInfo.LengthUnit & TextDecoder.Decode("", 61729)
+                                        sMat(i) = TextDecoder.Decode("", 58308) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).Kwu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.SubgradeUnit & TextDecoder.Decode("", 57528) & plListIn.ProjectInfo.LengthUnit & TextDecoder.Decode("", 61729)
+                                    ElseIf plListIn.Walls(BinaryResources.GetInt(1)).Stages(StageNo).UndrainedAnalysis = BinaryResources.GetInt(3) And theLayers(BoringSection.Layers(i).SoilTypeIndex).IsUndrained Then
+                                        sMat(i) = TextDecoder.Decode("", 58308) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).Kwu, BinaryResources.GetInt(1)) & TextDecoder.Decode("", 61950) & plListIn.ProjectInfo.SubgradeUnit & TextDecoder.Decode("", 57528) & plListIn.ProjectInfo.LengthUnit & TextDecoder.Decode("", 61729)
                                     End If
                                 End If
                             End If
@@ -212,7 +212,7 @@ Partial Module SupportDrawingModule
                     Y = CInt(TopY + (InputSoilProfilesLimits.Ymax - BoringSection.Layers(i).EL) * y0)
 
                     YFINAL = Y
-                    BrushFill.Color = theLayers(BoringSection.Layers(i).LayerIndex).Color
+                    BrushFill.Color = theLayers(BoringSection.Layers(i).SoilTypeIndex).Color
 
                     If UseTransparent Then BrushFill.Color = Color.FromArgb(TransparencyColor, BrushFill.Color.R, BrushFill.Color.G, BrushFill.Color.B)
                     If i < totLayers Then
@@ -240,23 +240,23 @@ Partial Module SupportDrawingModule
                     YFINAL = CInt(Y + (LayerHeight - DepthText(i)) * BinaryResources.GetDouble(17))
                     YFINAL = Math.Max(YFINAL, Y)
 
-                    theText = theLayers(BoringSection.Layers(i).LayerIndex).Name & sDrainage(i)
+                    theText = theLayers(BoringSection.Layers(i).SoilTypeIndex).Name & sDrainage(i)
                     oGraphics.DrawString(theText, SectionTitleFont, BrushText, CSng(X + Width / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(17) * oGraphics.MeasureString(theText, SectionTitleFont).Width), CSng(YFINAL))
                     YFINAL = YFINAL + fSizeTitle
 
                     Dim ShowRock As Boolean = CBool(BinaryResources.GetInt(0))
-                    If theLayers(BoringSection.Layers(i).LayerIndex).SoilType = BinaryResources.GetInt(16) AndAlso theLayers(BoringSection.Layers(i).LayerIndex).RockStrengthModel >= BinaryResources.GetInt(0) Then
+                    If theLayers(BoringSection.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(16) AndAlso theLayers(BoringSection.Layers(i).SoilTypeIndex).RockStrengthModel >= BinaryResources.GetInt(0) Then
                         ShowRock = CBool(BinaryResources.GetInt(1))
-                        theText = TextDecoder.Decode("", 60206) & theLayers(BoringSection.Layers(i).LayerIndex).GeologicalStrengthIndex
+                        theText = TextDecoder.Decode("", 60206) & theLayers(BoringSection.Layers(i).SoilTypeIndex).GeologicalStrengthIndex
                         oGraphics.DrawString(theText, PropertyFont, BrushText, CSng(X - BinaryResources.GetInt(21) + Width / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(17) * oGraphics.MeasureString(theText, PropertyFont).Width), CSng(YFINAL))
                         YFINAL = YFINAL + BinaryResources.GetInt(3) * fSizeProperty
-                        theText = TextDecoder.Decode("", 62275) & theLayers(BoringSection.Layers(i).LayerIndex).HoekBrownMi
+                        theText = TextDecoder.Decode("", 62275) & theLayers(BoringSection.Layers(i).SoilTypeIndex).HoekBrownMi
                         oGraphics.DrawString(theText, PropertyFont, BrushText, CSng(X - BinaryResources.GetInt(21) + Width / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(17) * oGraphics.MeasureString(theText, PropertyFont).Width), CSng(YFINAL))
                         YFINAL = YFINAL + BinaryResources.GetInt(3) * fSizeProperty
-                        theText = TextDecoder.Decode("", 57615) & theLayers(BoringSection.Layers(i).LayerIndex).HoekBrownDisturbance
+                        theText = TextDecoder.Decode("", 57615) & theLayers(BoringSection.Layers(i).SoilTypeIndex).HoekBrownDisturbance
                         oGraphics.DrawString(theText, PropertyFont, BrushText, CSng(X - BinaryResources.GetInt(21) + Width / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(17) * oGraphics.MeasureString(theText, PropertyFont).Width), CSng(YFINAL))
                         YFINAL = YFINAL + BinaryResources.GetInt(3) * fSizeProperty
-                        theText = GeometryHelpers.ConfigTextFour & TextDecoder.Decode("", 57539) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).IntactStrength, BinaryResources.GetInt(3)) & plListIn.ProjectInfo.ModulusUnit
+                        theText = GeometryHelpers.ConfigTextFour & TextDecoder.Decode("", 57539) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).IntactStrength, BinaryResources.GetInt(3)) & plListIn.ProjectInfo.ModulusUnit
                         oGraphics.DrawString(theText, PropertyFont, BrushText, CSng(X - BinaryResources.GetInt(21) + Width / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(17) * oGraphics.MeasureString(theText, PropertyFont).Width), CSng(YFINAL))
                         YFINAL = YFINAL + BinaryResources.GetInt(3) * fSizeProperty
                     End If
@@ -283,16 +283,16 @@ Partial Module SupportDrawingModule
                         End If
 
                         Try
-                            theText = SoilChangeFunctions.RETURN_SoilChangeString(plListIn.SoilChanges, BoringSection.Layers(i).LayerIndex, StageNo, plListIn.ProjectInfo.UnitSystem, theLayers, i, BoringSection, plListIn.ProjectInfo)
+                            theText = SoilChangeFunctions.RETURN_SoilChangeString(plListIn.SoilChanges, BoringSection.Layers(i).SoilTypeIndex, StageNo, plListIn.ProjectInfo.UnitSystem, theLayers, i, BoringSection, plListIn.ProjectInfo)
                             If theText <> "" Then oGraphics.DrawString(theText, PropertyFont, BrushText, CSng(X + BinaryResources.GetInt(45)), CSng(Y + BinaryResources.GetInt(3)))
                         Catch ex As Exception
 
                         End Try
 
-                        If theLayers(BoringSection.Layers(i).LayerIndex).AnisotropyMode > BinaryResources.GetInt(1) Then
-                            Select Case theLayers(BoringSection.Layers(i).LayerIndex).AnisotropyMode
+                        If theLayers(BoringSection.Layers(i).SoilTypeIndex).AnisotropyMode > BinaryResources.GetInt(1) Then
+                            Select Case theLayers(BoringSection.Layers(i).SoilTypeIndex).AnisotropyMode
                                 Case BinaryResources.GetInt(0)
-                                    oGraphics.DrawString(TextDecoder.Decode("", 60526) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).AnisotropyRatio, BinaryResources.GetInt(2)), PropertyFont, BrushText, CSng(X + Width / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(17) * oGraphics.MeasureString(TextDecoder.Decode("", 62015) & Math.Round(theLayers(BoringSection.Layers(i).LayerIndex).AnisotropyRatio, BinaryResources.GetInt(2)), PropertyFont).Width), CSng(YFINAL))
+                                    oGraphics.DrawString(TextDecoder.Decode("", 60526) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).AnisotropyRatio, BinaryResources.GetInt(2)), PropertyFont, BrushText, CSng(X + Width / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(17) * oGraphics.MeasureString(TextDecoder.Decode("", 62015) & Math.Round(theLayers(BoringSection.Layers(i).SoilTypeIndex).AnisotropyRatio, BinaryResources.GetInt(2)), PropertyFont).Width), CSng(YFINAL))
                                 Case BinaryResources.GetInt(3)
                                     oGraphics.DrawString(TextDecoder.Decode("", 59723), PropertyFont, BrushText, CSng(X + Width / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(17) * oGraphics.MeasureString(TextDecoder.Decode("", 59723), PropertyFont).Width), CSng(YFINAL))
                             End Select

@@ -31,7 +31,7 @@ Partial Friend Module SupportDrawingModule
             For c As Integer = BinaryResources.GetInt(0) To NumSections Step BinaryResources.GetInt(0)
                 y2 = Y + (VR.Ymax - bor.Layers(c).EL) * UnitsPerPixel
                 drawY = y2
-                brush.Color = regionList1.Item(bor.Layers(c).a).Color
+                brush.Color = regionList1.Item(bor.Layers(c).SoilTypeIndex).Color
                 If Hatching Then
                     brush.Color = Color.FromArgb(transparency, brush.Color.R, brush.Color.G, brush.Color.B)
                 End If
@@ -59,7 +59,7 @@ Partial Friend Module SupportDrawingModule
                     drawY = y2 + (wy - DrawingHeight(c)) * BinaryResources.GetDouble(17)
                     drawY = Math.Max(drawY, y2)
 
-                    str = regionList1.Item(bor.Layers(c).a).Name
+                    str = regionList1.Item(bor.Layers(c).SoilTypeIndex).Name
 
                     g.DrawString(str, Ft1, brush1, x1 + (Width / BinaryResources.GetDouble(11)) - BinaryResources.GetDouble(17) * g.MeasureString(str, Ft1).Width, drawY)
 
@@ -115,7 +115,7 @@ Partial Friend Module SupportDrawingModule
             For c As Integer = BinaryResources.GetInt(0) To NumSections Step BinaryResources.GetInt(0)
                 y2 = Y + (VR.Ymax - bor.Layers(c).EL) * UnitsPerPixel
                 drawY = y2
-                brush.Color = projectDB.Sleeves(bor.Layers(c).a).Color
+                brush.Color = projectDB.Sleeves(bor.Layers(c).SoilTypeIndex).Color
                 If Hatching Then
                     brush.Color = Color.FromArgb(transparency, brush.Color.R, brush.Color.G, brush.Color.B)
                 End If
@@ -140,12 +140,12 @@ Partial Friend Module SupportDrawingModule
                         g.DrawString(str1, Ft2, brush1, CSng(x1 + Width + BinaryResources.GetInt(3)), y2 - Ft2.Size)
                     End If
 
-                    Dim textSize As Single = g.MeasureString(projectDB.Sleeves(bor.Layers(c).a).Name, Ft1).Height
+                    Dim textSize As Single = g.MeasureString(projectDB.Sleeves(bor.Layers(c).SoilTypeIndex).Name, Ft1).Height
 
                     drawY = y2 + (wy - DrawingHeight(c)) * BinaryResources.GetDouble(17) - BinaryResources.GetDouble(17) * textSize
                     drawY = Math.Max(drawY, y2)
 
-                    str = projectDB.Sleeves(bor.Layers(c).a).Name
+                    str = projectDB.Sleeves(bor.Layers(c).SoilTypeIndex).Name
 
                     g.DrawString(str, Ft1, brush1, x1 + (Width / BinaryResources.GetDouble(11)) - BinaryResources.GetDouble(17) * g.MeasureString(str, Ft1).Width, drawY)
 

@@ -43,7 +43,7 @@ Partial Module SurfaceCalculations
 
             If iy >= Y And iy > Yi1 AndAlso Not lstY.Contains(iy) Then
                 lstY.Add(iy)
-                lst_PId.Add(MyBoring.Layers(i).a)
+                lst_PId.Add(MyBoring.Layers(i).SoilTypeIndex)
             End If
 
         Next
@@ -51,7 +51,7 @@ Partial Module SurfaceCalculations
         ' of layer N1.
         If Not lstY.Contains(Math.Max(Yi1, Y)) Then
             lstY.Add(Math.Max(Yi1, Y))
-            lst_PId.Add(MyBoring.Layers(N1).a)
+            lst_PId.Add(MyBoring.Layers(N1).SoilTypeIndex)
         End If
 
         ' A single elevation gives no interval, so there is nothing to sum.
@@ -210,9 +210,9 @@ Partial Module SurfaceCalculations
             ' Single layer: the weight of the whole column, less the dry reduction above x2. The
             ' first reduction applies when x2 lies between y and the surface, the second when x2
             ' is below y, where the whole column is above x2.
-            l = (mD0z - y) * MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal * Gamav_Ds
-            If x2 < mD0z And y < x2 Then l -= (mD0z - x2) * (MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).a).UnitWeightDry) * Gamav_Ds
-            If x2 < y Then l -= (mD0z - y) * (MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).a).UnitWeightDry) * Gamav_Ds
+            l = (mD0z - y) * MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal * Gamav_Ds
+            If x2 < mD0z And y < x2 Then l -= (mD0z - x2) * (MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightDry) * Gamav_Ds
+            If x2 < y Then l -= (mD0z - y) * (MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightDry) * Gamav_Ds
             l -= du
         Else
             it1a = 1
@@ -237,16 +237,16 @@ Partial Module SurfaceCalculations
             l = 0.0#
             If itx > 1 Then
                 For i = 1 To itx - 1
-                    l = l + (MyBoring.EL(i) - MyBoring.EL(i + 1)) * MyProfiles(MyBoring.Layers(i).a).UnitWeightTotal
+                    l = l + (MyBoring.EL(i) - MyBoring.EL(i + 1)) * MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightTotal
                 Next
-                l = l + (MyBoring.EL(itx) - y) * MyProfiles(MyBoring.Layers(itx).a).UnitWeightTotal
+                l = l + (MyBoring.EL(itx) - y) * MyProfiles(MyBoring.Layers(itx).SoilTypeIndex).UnitWeightTotal
             Else
-                l = l + (MyBoring.EL(itx) - y) * MyProfiles(MyBoring.Layers(itx).a).UnitWeightTotal
+                l = l + (MyBoring.EL(itx) - y) * MyProfiles(MyBoring.Layers(itx).SoilTypeIndex).UnitWeightTotal
             End If
 
             ' Ground above the first layer top is treated as layer 1 material.
             If mD0z > MyBoring.EL(1) Then
-                l = l + (mD0z - MyBoring.EL(1)) * MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal
+                l = l + (mD0z - MyBoring.EL(1)) * MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal
             End If
 
 
@@ -256,11 +256,11 @@ Partial Module SurfaceCalculations
             If mD0z < MyBoring.EL(1) Then
                 If it1a > 1 Then
                     For i = 1 To it1a - 1
-                        Yp1 = Yp1 + (MyBoring.EL(i) - MyBoring.EL(i + 1)) * MyProfiles(MyBoring.Layers(i).a).UnitWeightTotal
+                        Yp1 = Yp1 + (MyBoring.EL(i) - MyBoring.EL(i + 1)) * MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightTotal
                     Next
-                    Yp1 = Yp1 + (MyBoring.EL(it1a) - mD0z) * MyProfiles(MyBoring.Layers(it1a).a).UnitWeightTotal
+                    Yp1 = Yp1 + (MyBoring.EL(it1a) - mD0z) * MyProfiles(MyBoring.Layers(it1a).SoilTypeIndex).UnitWeightTotal
                 Else
-                    Yp1 = Yp1 + (MyBoring.EL(it1a) - mD0z) * MyProfiles(MyBoring.Layers(it1a).a).UnitWeightTotal
+                    Yp1 = Yp1 + (MyBoring.EL(it1a) - mD0z) * MyProfiles(MyBoring.Layers(it1a).SoilTypeIndex).UnitWeightTotal
                 End If
                 l = l - Yp1
             End If
@@ -283,12 +283,12 @@ Partial Module SurfaceCalculations
                     ' A layer wholly below x2 or y gives a negative overlap and contributes
                     ' nothing.
                     DL = Math.Max(DL, 0.0#)
-                    UR += DL * (MyProfiles(MyBoring.Layers(i).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(i).a).UnitWeightDry)
+                    UR += DL * (MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightDry)
                 Next
                 ' The extension above EL(1) is reduced in the same way, matching the weight added
                 ' for it above.
                 If mD0z > MyBoring.EL(1) Then
-                    UR += (mD0z - MyBoring.EL(1)) * (MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).a).UnitWeightDry)
+                    UR += (mD0z - MyBoring.EL(1)) * (MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightDry)
                 End If
 
             End If
@@ -349,9 +349,9 @@ Partial Module SurfaceCalculations
                 l = -(x2 - mD0z) * UpstreamWL * Gamav_Ds
             End If
         ElseIf Nlayers = 1 Then
-            l = (mD0z - x1) * MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal * Gamav_Ds
-            If x2 < mD0z And x1 < x2 Then l -= (mD0z - x2) * (MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).a).UnitWeightDry) * Gamav_Ds
-            If x2 < x1 Then l -= (mD0z - x1) * (MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).a).UnitWeightDry) * Gamav_Ds
+            l = (mD0z - x1) * MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal * Gamav_Ds
+            If x2 < mD0z And x1 < x2 Then l -= (mD0z - x2) * (MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightDry) * Gamav_Ds
+            If x2 < x1 Then l -= (mD0z - x1) * (MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightDry) * Gamav_Ds
             l -= x
         Else
             it1 = 1
@@ -372,15 +372,15 @@ Partial Module SurfaceCalculations
             l = 0.0#
             If itx > 1 Then
                 For i = 1 To itx - 1
-                    l = l + (MyBoring.Layers(i).EL - MyBoring.Layers(i + 1).EL) * MyProfiles(MyBoring.Layers(i).a).UnitWeightTotal
+                    l = l + (MyBoring.Layers(i).EL - MyBoring.Layers(i + 1).EL) * MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightTotal
                 Next
-                l = l + (MyBoring.Layers(itx).EL - x1) * MyProfiles(MyBoring.Layers(itx).a).UnitWeightTotal
+                l = l + (MyBoring.Layers(itx).EL - x1) * MyProfiles(MyBoring.Layers(itx).SoilTypeIndex).UnitWeightTotal
             Else
-                l = l + (MyBoring.Layers(itx).EL - x1) * MyProfiles(MyBoring.Layers(itx).a).UnitWeightTotal
+                l = l + (MyBoring.Layers(itx).EL - x1) * MyProfiles(MyBoring.Layers(itx).SoilTypeIndex).UnitWeightTotal
             End If
 
             If mD0z > MyBoring.Layers(1).EL Then
-                l = l + (mD0z - MyBoring.Layers(1).EL) * MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal
+                l = l + (mD0z - MyBoring.Layers(1).EL) * MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal
             End If
 
 
@@ -388,11 +388,11 @@ Partial Module SurfaceCalculations
             If mD0z < MyBoring.Layers(1).EL Then
                 If it1 > 1 Then
                     For i = 1 To it1 - 1
-                        Yp1 = Yp1 + (MyBoring.Layers(i).EL - MyBoring.Layers(i + 1).EL) * MyProfiles(MyBoring.Layers(i).a).UnitWeightTotal
+                        Yp1 = Yp1 + (MyBoring.Layers(i).EL - MyBoring.Layers(i + 1).EL) * MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightTotal
                     Next
-                    Yp1 = Yp1 + (MyBoring.Layers(it1).EL - mD0z) * MyProfiles(MyBoring.Layers(it1).a).UnitWeightTotal
+                    Yp1 = Yp1 + (MyBoring.Layers(it1).EL - mD0z) * MyProfiles(MyBoring.Layers(it1).SoilTypeIndex).UnitWeightTotal
                 Else
-                    Yp1 = Yp1 + (MyBoring.Layers(it1).EL - mD0z) * MyProfiles(MyBoring.Layers(it1).a).UnitWeightTotal
+                    Yp1 = Yp1 + (MyBoring.Layers(it1).EL - mD0z) * MyProfiles(MyBoring.Layers(it1).SoilTypeIndex).UnitWeightTotal
                 End If
                 l = l - Yp1
             End If
@@ -410,10 +410,10 @@ Partial Module SurfaceCalculations
                         DL = Math.Min(MyBoring.Layers(i).EL, mD0z) - Math.Max(x2, x1)
                     End If
                     DL = Math.Max(DL, 0.0#)
-                    UR += DL * (MyProfiles(MyBoring.Layers(i).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(i).a).UnitWeightDry)
+                    UR += DL * (MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightDry)
                 Next
                 If mD0z > MyBoring.Layers(1).EL Then
-                    UR += (mD0z - MyBoring.Layers(1).EL) * (MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).a).UnitWeightDry)
+                    UR += (mD0z - MyBoring.Layers(1).EL) * (MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightDry)
                 End If
 
             End If
@@ -553,9 +553,9 @@ Partial Module SurfaceCalculations
             End If
 
         ElseIf Nlayers = 1 Then
-            l = (mD0z - y) * MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal * Gamav_Ds
-            If x2 < mD0z And y < x2 Then l -= (mD0z - x2) * (MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).a).UnitWeightDry) * Gamav_Ds
-            If x2 < y Then l -= (mD0z - y) * (MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).a).UnitWeightDry) * Gamav_Ds
+            l = (mD0z - y) * MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal * Gamav_Ds
+            If x2 < mD0z And y < x2 Then l -= (mD0z - x2) * (MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightDry) * Gamav_Ds
+            If x2 < y Then l -= (mD0z - y) * (MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightDry) * Gamav_Ds
             l -= du
         Else
             it1a = 1
@@ -576,15 +576,15 @@ Partial Module SurfaceCalculations
             l = 0.0#
             If itx > 1 Then
                 For i = 1 To itx - 1
-                    l = l + (MyBoring.Layers(i).EL - MyBoring.Layers(i + 1).EL) * MyProfiles(MyBoring.Layers(i).a).UnitWeightTotal
+                    l = l + (MyBoring.Layers(i).EL - MyBoring.Layers(i + 1).EL) * MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightTotal
                 Next
-                l = l + (MyBoring.Layers(itx).EL - y) * MyProfiles(MyBoring.Layers(itx).a).UnitWeightTotal
+                l = l + (MyBoring.Layers(itx).EL - y) * MyProfiles(MyBoring.Layers(itx).SoilTypeIndex).UnitWeightTotal
             Else
-                l = l + (MyBoring.Layers(itx).EL - y) * MyProfiles(MyBoring.Layers(itx).a).UnitWeightTotal
+                l = l + (MyBoring.Layers(itx).EL - y) * MyProfiles(MyBoring.Layers(itx).SoilTypeIndex).UnitWeightTotal
             End If
 
             If mD0z > MyBoring.Layers(1).EL Then
-                l = l + (mD0z - MyBoring.Layers(1).EL) * MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal
+                l = l + (mD0z - MyBoring.Layers(1).EL) * MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal
             End If
 
 
@@ -592,11 +592,11 @@ Partial Module SurfaceCalculations
             If mD0z < MyBoring.Layers(1).EL Then
                 If it1a > 1 Then
                     For i = 1 To it1a - 1
-                        Yp1 = Yp1 + (MyBoring.Layers(i).EL - MyBoring.Layers(i + 1).EL) * MyProfiles(MyBoring.Layers(i).a).UnitWeightTotal
+                        Yp1 = Yp1 + (MyBoring.Layers(i).EL - MyBoring.Layers(i + 1).EL) * MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightTotal
                     Next
-                    Yp1 = Yp1 + (MyBoring.Layers(it1a).EL - mD0z) * MyProfiles(MyBoring.Layers(it1a).a).UnitWeightTotal
+                    Yp1 = Yp1 + (MyBoring.Layers(it1a).EL - mD0z) * MyProfiles(MyBoring.Layers(it1a).SoilTypeIndex).UnitWeightTotal
                 Else
-                    Yp1 = Yp1 + (MyBoring.Layers(it1a).EL - mD0z) * MyProfiles(MyBoring.Layers(it1a).a).UnitWeightTotal
+                    Yp1 = Yp1 + (MyBoring.Layers(it1a).EL - mD0z) * MyProfiles(MyBoring.Layers(it1a).SoilTypeIndex).UnitWeightTotal
                 End If
                 l = l - Yp1
             End If
@@ -614,10 +614,10 @@ Partial Module SurfaceCalculations
                         DL = Math.Min(MyBoring.Layers(i).EL, mD0z) - Math.Max(x2, y)
                     End If
                     DL = Math.Max(DL, 0.0#)
-                    UR += DL * (MyProfiles(MyBoring.Layers(i).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(i).a).UnitWeightDry)
+                    UR += DL * (MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightDry)
                 Next
                 If mD0z > MyBoring.Layers(1).EL Then
-                    UR += (mD0z - MyBoring.Layers(1).EL) * (MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).a).UnitWeightDry)
+                    UR += (mD0z - MyBoring.Layers(1).EL) * (MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightDry)
                 End If
 
             End If
@@ -690,9 +690,9 @@ Partial Module SurfaceCalculations
             l = 0
 
         ElseIf Nlayers = 1 Then
-            l = (mD0z - y) * MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal * Gamav_Ds
-            If x2 < mD0z And y < x2 Then l -= (mD0z - x2) * (MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).a).UnitWeightDry) * Gamav_Ds
-            If x2 < y Then l -= (mD0z - y) * (MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).a).UnitWeightDry) * Gamav_Ds
+            l = (mD0z - y) * MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal * Gamav_Ds
+            If x2 < mD0z And y < x2 Then l -= (mD0z - x2) * (MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightDry) * Gamav_Ds
+            If x2 < y Then l -= (mD0z - y) * (MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightDry) * Gamav_Ds
             l -= du
         Else
             it1a = 1
@@ -713,15 +713,15 @@ Partial Module SurfaceCalculations
             l = 0.0#
             If itx > 1 Then
                 For i = 1 To itx - 1
-                    l = l + (MyBoring.Layers(i).EL - MyBoring.Layers(i + 1).EL) * MyProfiles(MyBoring.Layers(i).a).UnitWeightTotal
+                    l = l + (MyBoring.Layers(i).EL - MyBoring.Layers(i + 1).EL) * MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightTotal
                 Next
-                l = l + (MyBoring.Layers(itx).EL - y) * MyProfiles(MyBoring.Layers(itx).a).UnitWeightTotal
+                l = l + (MyBoring.Layers(itx).EL - y) * MyProfiles(MyBoring.Layers(itx).SoilTypeIndex).UnitWeightTotal
             Else
-                l = l + (MyBoring.Layers(itx).EL - y) * MyProfiles(MyBoring.Layers(itx).a).UnitWeightTotal
+                l = l + (MyBoring.Layers(itx).EL - y) * MyProfiles(MyBoring.Layers(itx).SoilTypeIndex).UnitWeightTotal
             End If
 
             If mD0z > MyBoring.Layers(1).EL Then
-                l = l + (mD0z - MyBoring.Layers(1).EL) * MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal
+                l = l + (mD0z - MyBoring.Layers(1).EL) * MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal
             End If
 
 
@@ -729,11 +729,11 @@ Partial Module SurfaceCalculations
             If mD0z < MyBoring.Layers(1).EL Then
                 If it1a > 1 Then
                     For i = 1 To it1a - 1
-                        Yp1 = Yp1 + (MyBoring.Layers(i).EL - MyBoring.Layers(i + 1).EL) * MyProfiles(MyBoring.Layers(i).a).UnitWeightTotal
+                        Yp1 = Yp1 + (MyBoring.Layers(i).EL - MyBoring.Layers(i + 1).EL) * MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightTotal
                     Next
-                    Yp1 = Yp1 + (MyBoring.Layers(it1a).EL - mD0z) * MyProfiles(MyBoring.Layers(it1a).a).UnitWeightTotal
+                    Yp1 = Yp1 + (MyBoring.Layers(it1a).EL - mD0z) * MyProfiles(MyBoring.Layers(it1a).SoilTypeIndex).UnitWeightTotal
                 Else
-                    Yp1 = Yp1 + (MyBoring.Layers(it1a).EL - mD0z) * MyProfiles(MyBoring.Layers(it1a).a).UnitWeightTotal
+                    Yp1 = Yp1 + (MyBoring.Layers(it1a).EL - mD0z) * MyProfiles(MyBoring.Layers(it1a).SoilTypeIndex).UnitWeightTotal
                 End If
                 l = l - Yp1
             End If
@@ -751,10 +751,10 @@ Partial Module SurfaceCalculations
                         DL = Math.Min(MyBoring.Layers(i).EL, mD0z) - Math.Max(x2, y)
                     End If
                     DL = Math.Max(DL, 0.0#)
-                    UR += DL * (MyProfiles(MyBoring.Layers(i).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(i).a).UnitWeightDry)
+                    UR += DL * (MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(i).SoilTypeIndex).UnitWeightDry)
                 Next
                 If mD0z > MyBoring.Layers(1).EL Then
-                    UR += (mD0z - MyBoring.Layers(1).EL) * (MyProfiles(MyBoring.Layers(1).a).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).a).UnitWeightDry)
+                    UR += (mD0z - MyBoring.Layers(1).EL) * (MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightTotal - MyProfiles(MyBoring.Layers(1).SoilTypeIndex).UnitWeightDry)
                 End If
 
             End If

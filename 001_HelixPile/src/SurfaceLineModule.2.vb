@@ -41,7 +41,7 @@ Partial Module SurfaceLineModule
 
             For i = BinaryResources.GetInt(0) To Nlayers Step BinaryResources.GetInt(0)
                 y1 = y0 + (Info.Ymax - boring.EL(i)) * lghts
-                br.Color = Soils.Item(boring.Layers(i).a).Color
+                br.Color = Soils.Item(boring.Layers(i).SoilTypeIndex).Color
                 If UseBackAlpha Then br.Color = Color.FromArgb(BackAlpha, CInt(br.Color.R), CInt(br.Color.G), CInt(br.Color.B))
 
                 Dim hs As Integer
@@ -61,7 +61,7 @@ Partial Module SurfaceLineModule
                     g.FillRectangle(br, x1, y1, lw, hs)
                     g.DrawRectangle(pen, x1, y1, lw, hs)
                     Appo = ""
-                    If Soils(boring.Layers(i).a).SoilType = BinaryResources.GetInt(0) Then
+                    If Soils(boring.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                         Select Case Settings.Stages(StgI).UndrainedAnalysis
                             Case enumAmmissibleTractionMode.ShortTerm_and_LongTerm
                                 Appo = TextDecoder.Decode("", 61935)
@@ -69,44 +69,44 @@ Partial Module SurfaceLineModule
                                 Appo = TextDecoder.Decode("", 61785)
                             Case enumAmmissibleTractionMode.Correlated
                                 Appo = TextDecoder.Decode("", 61935)
-                                If Soils(boring.Layers(i).a).IsUndrained Then Appo = TextDecoder.Decode("", 61785)
+                                If Soils(boring.Layers(i).SoilTypeIndex).IsUndrained Then Appo = TextDecoder.Decode("", 61785)
                         End Select
 
                     End If
 
-                    STR = Soils(boring.Layers(i).a).Name & Appo
+                    STR = Soils(boring.Layers(i).SoilTypeIndex).Name & Appo
 
                     g.DrawString(STR, StratiFont, bw, x1 + lw / BinaryResources.GetDouble(11) - STR.Length * BinaryResources.GetInt(2), y1 + hs / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(15))
 
                     If UnitConversions.HasUnsavedChanges Then
                         Dim ch, fr As Double
 
-                        ch = Math.Round(Soils(boring.Layers(i).a).Cohesion, BinaryResources.GetInt(1))
-                        fr = Math.Round(Soils(boring.Layers(i).a).FrictionAngle, BinaryResources.GetInt(3))
+                        ch = Math.Round(Soils(boring.Layers(i).SoilTypeIndex).Cohesion, BinaryResources.GetInt(1))
+                        fr = Math.Round(Soils(boring.Layers(i).SoilTypeIndex).FrictionAngle, BinaryResources.GetInt(3))
 
 
                         Appo = TextDecoder.Decode("", 63205)
-                        If Soils(boring.Layers(i).a).SoilType = BinaryResources.GetInt(0) Then
+                        If Soils(boring.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                             Select Case Settings.Stages(StgI).UndrainedAnalysis
                                 Case enumAmmissibleTractionMode.ShortTerm_and_LongTerm
                                     Appo = TextDecoder.Decode("", 58661)
-                                    ch = Soils(boring.Layers(i).a).Cohesion
-                                    fr = Soils(boring.Layers(i).a).FrictionAngle
+                                    ch = Soils(boring.Layers(i).SoilTypeIndex).Cohesion
+                                    fr = Soils(boring.Layers(i).SoilTypeIndex).FrictionAngle
                                 Case enumAmmissibleTractionMode.ShortTerm
                                     Appo = TextDecoder.Decode("", 58252)
-                                    ch = Soils(boring.Layers(i).a).UndrainedShearStrength
+                                    ch = Soils(boring.Layers(i).SoilTypeIndex).UndrainedShearStrength
                                     fr = BinaryResources.GetDouble(8)
                                 Case enumAmmissibleTractionMode.Correlated
                                     Appo = TextDecoder.Decode("", 63445)
-                                    ch = Soils(boring.Layers(i).a).UndrainedShearStrength
-                                    If Soils(boring.Layers(i).a).IsUndrained Then fr = BinaryResources.GetDouble(8)
+                                    ch = Soils(boring.Layers(i).SoilTypeIndex).UndrainedShearStrength
+                                    If Soils(boring.Layers(i).SoilTypeIndex).IsUndrained Then fr = BinaryResources.GetDouble(8)
                             End Select
 
                         End If
 
                         STR =
                             GeometryHelpers.ConfigTextNine &
-                            TextDecoder.Decode("", 61832) & Math.Round(Soils(boring.Layers(i).a).UnitWeightTotal, BinaryResources.GetInt(2)) &
+                            TextDecoder.Decode("", 61832) & Math.Round(Soils(boring.Layers(i).SoilTypeIndex).UnitWeightTotal, BinaryResources.GetInt(2)) &
                             TextDecoder.Decode("", 58567) & Settings.ProjectInfo.e &
                             TextDecoder.Decode("", 62673) & Appo &
                             Math.Round(ch, BinaryResources.GetInt(1)) &
@@ -128,20 +128,20 @@ Partial Module SurfaceLineModule
 
                         If UnitConversions.HasUnsavedChanges And Settings.Stages(BinaryResources.GetInt(1)).UseSprings Then
                             SpringStr = TextDecoder.Decode("", 58567)
-                            Select Case Soils(boring.Layers(i).a).Model
+                            Select Case Soils(boring.Layers(i).SoilTypeIndex).Model
                                 Case soil_type.sand
-                                    SpringStr = TextDecoder.Decode("", 59198) & Math.Round(Soils(boring.Layers(i).a).ElasticModulus, BinaryResources.GetInt(1)) &
-                                          TextDecoder.Decode("", 58567) & Settings.ProjectInfo.c & TextDecoder.Decode("", 60969) & Math.Round(Soils(boring.Layers(i).a).EurRatio, BinaryResources.GetInt(3))
+                                    SpringStr = TextDecoder.Decode("", 59198) & Math.Round(Soils(boring.Layers(i).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1)) &
+                                          TextDecoder.Decode("", 58567) & Settings.ProjectInfo.c & TextDecoder.Decode("", 60969) & Math.Round(Soils(boring.Layers(i).SoilTypeIndex).EurRatio, BinaryResources.GetInt(3))
                                 Case soil_type.OCR_clay
-                                    SpringStr = TextDecoder.Decode("", 59198) & Math.Round(Soils(boring.Layers(i).a).ElasticModulus, BinaryResources.GetInt(1)) &
-                                          TextDecoder.Decode("", 58567) & Settings.ProjectInfo.c & TextDecoder.Decode("", 63499) & Math.Round(Soils(boring.Layers(i).a).EurRatio, BinaryResources.GetInt(3)) &
-                                          TextDecoder.Decode("", 62385) & Math.Round(Soils(boring.Layers(i).a).ModulusExponent, BinaryResources.GetInt(2))
+                                    SpringStr = TextDecoder.Decode("", 59198) & Math.Round(Soils(boring.Layers(i).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1)) &
+                                          TextDecoder.Decode("", 58567) & Settings.ProjectInfo.c & TextDecoder.Decode("", 63499) & Math.Round(Soils(boring.Layers(i).SoilTypeIndex).EurRatio, BinaryResources.GetInt(3)) &
+                                          TextDecoder.Decode("", 62385) & Math.Round(Soils(boring.Layers(i).SoilTypeIndex).ModulusExponent, BinaryResources.GetInt(2))
                                 Case soil_type.NC_clay
-                                    SpringStr = TextDecoder.Decode("", 59564) & Math.Round(Soils(boring.Layers(i).a).InterfaceFriction, BinaryResources.GetInt(1)) &
+                                    SpringStr = TextDecoder.Decode("", 59564) & Math.Round(Soils(boring.Layers(i).SoilTypeIndex).InterfaceFriction, BinaryResources.GetInt(1)) &
                                           TextDecoder.Decode("", 58567) & Settings.ProjectInfo.b & TextDecoder.Decode("", 57974) & Settings.ProjectInfo.pan &
-                                          TextDecoder.Decode("", 60577) & Math.Round(Soils(boring.Layers(i).a).EurRatio, BinaryResources.GetInt(3))
+                                          TextDecoder.Decode("", 60577) & Math.Round(Soils(boring.Layers(i).SoilTypeIndex).EurRatio, BinaryResources.GetInt(3))
                                 Case soil_type.ELASTIC
-                                    SpringStr = TextDecoder.Decode("", 60352) & Math.Round(Soils(boring.Layers(i).a).Eu, BinaryResources.GetInt(1)) &
+                                    SpringStr = TextDecoder.Decode("", 60352) & Math.Round(Soils(boring.Layers(i).SoilTypeIndex).Eu, BinaryResources.GetInt(1)) &
                                        TextDecoder.Decode("", 58567) & Settings.ProjectInfo.c
                             End Select
 
@@ -210,30 +210,30 @@ Partial Module SurfaceLineModule
 
             For i = BinaryResources.GetInt(0) To Nlayers Step BinaryResources.GetInt(0)
 
-                TT = Math.Round(Soils.Item(boring.Layers(i).a).Cohesion, dcorr - BinaryResources.GetInt(0))
-                FR = Math.Round(Soils.Item(boring.Layers(i).a).FrictionAngle, BinaryResources.GetInt(3))
+                TT = Math.Round(Soils.Item(boring.Layers(i).SoilTypeIndex).Cohesion, dcorr - BinaryResources.GetInt(0))
+                FR = Math.Round(Soils.Item(boring.Layers(i).SoilTypeIndex).FrictionAngle, BinaryResources.GetInt(3))
 
                 Dr = TextDecoder.Decode("", 60577)
 
                 Titles(i) = ""
-                If DrawBond Then Bonds(i) = TextDecoder.Decode("", 60600) & Math.Round(Soils.Item(boring.Layers(i).a).Bond, BinaryResources.GetInt(2)) & Settings.ProjectInfo.q
-                If Soils.Item(boring.Layers(i).a).SoilType = BinaryResources.GetInt(0) Then
+                If DrawBond Then Bonds(i) = TextDecoder.Decode("", 60600) & Math.Round(Soils.Item(boring.Layers(i).SoilTypeIndex).Bond, BinaryResources.GetInt(2)) & Settings.ProjectInfo.q
+                If Soils.Item(boring.Layers(i).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                     Select Case Settings.Stages(StgI).UndrainedAnalysis
                         Case enumAmmissibleTractionMode.ShortTerm_and_LongTerm
                             Dr = TextDecoder.Decode("", 59587)
 
-                            TT = Soils.Item(boring.Layers(i).a).Cohesion
-                            FR = Soils.Item(boring.Layers(i).a).FrictionAngle
+                            TT = Soils.Item(boring.Layers(i).SoilTypeIndex).Cohesion
+                            FR = Soils.Item(boring.Layers(i).SoilTypeIndex).FrictionAngle
                             Titles(i) = TextDecoder.Decode("", 58847)
                         Case enumAmmissibleTractionMode.ShortTerm
                             Dr = TextDecoder.Decode("", 57859)
-                            TT = Soils.Item(boring.Layers(i).a).UndrainedShearStrength
+                            TT = Soils.Item(boring.Layers(i).SoilTypeIndex).UndrainedShearStrength
                             FR = BinaryResources.GetDouble(8)
                             Titles(i) = TextDecoder.Decode("", 61834)
                         Case enumAmmissibleTractionMode.Correlated
                             Dr = TextDecoder.Decode("", 57859)
-                            TT = Soils.Item(boring.Layers(i).a).UndrainedShearStrength
-                            If Soils.Item(boring.Layers(i).a).IsUndrained Then
+                            TT = Soils.Item(boring.Layers(i).SoilTypeIndex).UndrainedShearStrength
+                            If Soils.Item(boring.Layers(i).SoilTypeIndex).IsUndrained Then
                                 FR = BinaryResources.GetDouble(8)
                                 Titles(i) = TextDecoder.Decode("", 61834)
                             Else
@@ -245,7 +245,7 @@ Partial Module SurfaceLineModule
                 End If
 
                 UndheightDr(i) = GeometryHelpers.ConfigTextNine &
-                            TextDecoder.Decode("", 58806) & Math.Round(Soils.Item(boring.Layers(i).a).UnitWeightTotal, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 60874) & Settings.ProjectInfo.e
+                            TextDecoder.Decode("", 58806) & Math.Round(Soils.Item(boring.Layers(i).SoilTypeIndex).UnitWeightTotal, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 60874) & Settings.ProjectInfo.e
                 If TT > BinaryResources.GetDouble(8) Then
                     DepthsStr(i) = Dr & Math.Round(TT, dcorr) & TextDecoder.Decode("", 60874) & Settings.ProjectInfo.f
                 End If
@@ -255,7 +255,7 @@ Partial Module SurfaceLineModule
                     Derivate(i) = GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 58090) & Math.Round(FR, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 60450)
                 End If
 
-                lw = Math.Max(lw, g.MeasureString(Soils.Item(boring.Layers(i).a).Name, StratiFont).Width)
+                lw = Math.Max(lw, g.MeasureString(Soils.Item(boring.Layers(i).SoilTypeIndex).Name, StratiFont).Width)
                 lw = Math.Max(lw, g.MeasureString(UndheightDr(i), SmallFont).Width)
                 Uns(i) = TT
                 FRs(i) = FR
@@ -277,23 +277,23 @@ Partial Module SurfaceLineModule
                 If UnitConversions.HasUnsavedChanges And Settings.Stages(StgI).d.PerformSettlementAnalysis Then
                     allh(i) += rdx
 
-                    Select Case Soils.Item(boring.Layers(i).a).Model
+                    Select Case Soils.Item(boring.Layers(i).SoilTypeIndex).Model
                         Case soil_type.sand
-                            ModulusStr(i) = TextDecoder.Decode("", 60044) & Math.Round(Soils.Item(boring.Layers(i).a).ElasticModulus, BinaryResources.GetInt(1)) &
+                            ModulusStr(i) = TextDecoder.Decode("", 60044) & Math.Round(Soils.Item(boring.Layers(i).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1)) &
                                  TextDecoder.Decode("", 60874) & Settings.ProjectInfo.c
                         Case soil_type.OCR_clay
-                            ModulusStr(i) = TextDecoder.Decode("", 60044) & Math.Round(Soils.Item(boring.Layers(i).a).ElasticModulus, BinaryResources.GetInt(1)) &
+                            ModulusStr(i) = TextDecoder.Decode("", 60044) & Math.Round(Soils.Item(boring.Layers(i).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1)) &
                                  TextDecoder.Decode("", 60874) & Settings.ProjectInfo.c & TextDecoder.Decode("", 58425) &
-                                 Math.Round(Soils.Item(boring.Layers(i).a).ModulusExponent, BinaryResources.GetInt(2))
+                                 Math.Round(Soils.Item(boring.Layers(i).SoilTypeIndex).ModulusExponent, BinaryResources.GetInt(2))
                         Case soil_type.NC_clay
-                            ModulusStr(i) = TextDecoder.Decode("", 60044) & Math.Round(Soils.Item(boring.Layers(i).a).ElasticModulus, BinaryResources.GetInt(1)) &
+                            ModulusStr(i) = TextDecoder.Decode("", 60044) & Math.Round(Soils.Item(boring.Layers(i).SoilTypeIndex).ElasticModulus, BinaryResources.GetInt(1)) &
                                  TextDecoder.Decode("", 60874) & Settings.ProjectInfo.c & TextDecoder.Decode("", 58425) &
-                                 Math.Round(Soils.Item(boring.Layers(i).a).ModulusExponent, BinaryResources.GetInt(2)) &
-                                 TextDecoder.Decode("", 57824) & Math.Round(Soils.Item(boring.Layers(i).a).eRF, BinaryResources.GetInt(0))
+                                 Math.Round(Soils.Item(boring.Layers(i).SoilTypeIndex).ModulusExponent, BinaryResources.GetInt(2)) &
+                                 TextDecoder.Decode("", 57824) & Math.Round(Soils.Item(boring.Layers(i).SoilTypeIndex).eRF, BinaryResources.GetInt(0))
                         Case soil_type.ELASTIC
-                            ModulusStr(i) = TextDecoder.Decode("", 60474) & Math.Round(Soils.Item(boring.Layers(i).a).InterfaceFriction, BinaryResources.GetInt(1)) &
+                            ModulusStr(i) = TextDecoder.Decode("", 60474) & Math.Round(Soils.Item(boring.Layers(i).SoilTypeIndex).InterfaceFriction, BinaryResources.GetInt(1)) &
                                  TextDecoder.Decode("", 60874) & Settings.ProjectInfo.b & TextDecoder.Decode("", 60177) & Settings.ProjectInfo.pan &
-                                 TextDecoder.Decode("", 57872) & Math.Round(Soils.Item(boring.Layers(i).a).InterfaceFriction * Soils.Item(boring.Layers(i).a).EurRatio, BinaryResources.GetInt(1)) &
+                                 TextDecoder.Decode("", 57872) & Math.Round(Soils.Item(boring.Layers(i).SoilTypeIndex).InterfaceFriction * Soils.Item(boring.Layers(i).SoilTypeIndex).EurRatio, BinaryResources.GetInt(1)) &
                                  TextDecoder.Decode("", 60874) & Settings.ProjectInfo.b & TextDecoder.Decode("", 60177) & Settings.ProjectInfo.pan &
                                  TextDecoder.Decode("", 63695)
 
@@ -311,7 +311,7 @@ Partial Module SurfaceLineModule
                 ix1 = y0 + (Info.Ymax - boring.EL(i)) * lghts
                 y0s = ix1
 
-                br.Color = Soils.Item(boring.Layers(i).a).Color
+                br.Color = Soils.Item(boring.Layers(i).SoilTypeIndex).Color
                 If UseBackAlpha Then br.Color = Color.FromArgb(BackAlpha, br.Color.R, br.Color.G, br.Color.B)
 
                 Dim hs As Integer
@@ -341,7 +341,7 @@ Partial Module SurfaceLineModule
 
                     ix1 = Math.Max(ix1, y0s)
 
-                    STR = Soils.Item(boring.Layers(i).a).Name & Titles(i)
+                    STR = Soils.Item(boring.Layers(i).SoilTypeIndex).Name & Titles(i)
 
                     g.DrawString(STR, StratiFont, bw, x1 + lw / BinaryResources.GetDouble(11) - BinaryResources.GetDouble(17) * g.MeasureString(STR, StratiFont).Width, ix1)
                     ix1 = ix1 + ldx

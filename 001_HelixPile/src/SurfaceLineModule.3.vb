@@ -51,7 +51,7 @@ Partial Module SurfaceLineModule
         'boring name
         For ii = 1 To BoringList(FEAWS.BoringIndex).Nlayers
             MyInt = ii + 1
-            SoilIndex = BoringList(FEAWS.BoringIndex).Layers.Item(ii).a
+            SoilIndex = BoringList(FEAWS.BoringIndex).Layers.Item(ii).SoilTypeIndex
             MyBrush(MyInt) = New SolidBrush(FellinusSoilLayerCollection.Item(SoilIndex).Color)
             tmpText = Math.Round(FellinusSoilLayerCollection.Item(SoilIndex).Cohesion, 2)
             tmpText2 = Math.Round(FellinusSoilLayerCollection.Item(SoilIndex).UndrainedShearStrength, 2)
@@ -108,7 +108,7 @@ Partial Module SurfaceLineModule
             CellText(N, 1) = vbCr & "(" & FEAWS.ProjectInfo.c & ")"
             For ii = 1 To BoringList(FEAWS.BoringIndex).Nlayers
                 MyInt = ii + 1
-                SoilIndex = BoringList(FEAWS.BoringIndex).Layers.Item(ii).a
+                SoilIndex = BoringList(FEAWS.BoringIndex).Layers.Item(ii).SoilTypeIndex
                 CellText(N, MyInt) = Math.Round(FellinusSoilLayerCollection.Item(SoilIndex).qBearingULT, FEAWS.ProjectInfo.ai + 1)
             Next
             N = N + 1
@@ -122,7 +122,7 @@ Partial Module SurfaceLineModule
             For ii = 1 To BoringList(FEAWS.BoringIndex).Nlayers
                 N = TMPrirow
                 MyInt = ii + 1
-                SoilIndex = BoringList(FEAWS.BoringIndex).Layers.Item(ii).a
+                SoilIndex = BoringList(FEAWS.BoringIndex).Layers.Item(ii).SoilTypeIndex
                 tmpText = " "
                 Select Case FellinusSoilLayerCollection.Item(SoilIndex).Model
                     Case 0
@@ -158,7 +158,7 @@ Partial Module SurfaceLineModule
             For ii = 1 To BoringList(FEAWS.BoringIndex).Nlayers
                 N = TMPrirow
                 MyInt = ii + 1
-                SoilIndex = BoringList(FEAWS.BoringIndex).Layers.Item(ii).a
+                SoilIndex = BoringList(FEAWS.BoringIndex).Layers.Item(ii).SoilTypeIndex
                 CellText(N, MyInt) = " "
                 CellText(N + 1, MyInt) = " "
                 CellText(N + 2, MyInt) = " "

@@ -78,7 +78,7 @@ Partial Friend Module BasalFootingCalculator
             S = 0.33 + 0.67 * 1.5
         End If
         If nFase > 3 Then
-            S = UnitConversions.MaterialTable(nFase - 1).S
+            S = UnitConversions.MaterialTable(nFase - 1).SectionModulus
             S *= 4
         End If
         Dim Am As Double = 1.1 * (b * S) ^ 0.12
@@ -257,7 +257,7 @@ Partial Friend Module BasalFootingCalculator
             l = 6.7
         End If
         If BIndex >= 3 Then
-            l = l * UnitConversions.MaterialTable(1).S / UnitConversions.MaterialTable(BIndex - 1).S
+            l = l * UnitConversions.MaterialTable(1).SectionModulus / UnitConversions.MaterialTable(BIndex - 1).SectionModulus
         End If
 
         Try

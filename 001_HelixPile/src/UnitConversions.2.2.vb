@@ -112,7 +112,7 @@ tstart:
     End Sub
     Public Structure UnitConversion
         Dim Name As String
-        Dim LengthFactor As Double
+        Dim L As Double
         Dim D As Double
         Dim Dx As Double
         Dim Area As Double
@@ -129,20 +129,20 @@ tstart:
         Dim Weight As Double
         Dim PressureRatio As Double
         Dim FrictionFactor As Double
-        Dim Decimals As Integer
-        Dim Code1 As Integer
-        Dim Code2 As Integer
-        Dim Code3 As Integer
+        Dim h As Integer
+        Dim i As Integer
+        Dim j As Integer
+        Dim k As Integer
         Dim rF As Integer
         Dim Code4 As Integer
-        Dim Code5 As Integer
-        Dim Code6 As Integer
-        Dim Code7 As Integer
-        Dim Code8 As Integer
-        Dim Code9 As Integer
-        Dim Code10 As Integer
+        Dim m As Integer
+        Dim n As Integer
+        Dim o As Integer
+        Dim p As Integer
+        Dim q As Integer
+        Dim r As Integer
         Dim Code11 As Integer
-        Dim Code12 As Integer
+        Dim t As Integer
     End Structure
 
     Public Structure ProfilePoint

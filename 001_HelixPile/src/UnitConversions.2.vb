@@ -537,7 +537,7 @@ Partial Module UnitConversions
         a(0).DensityFactor = BinaryResources.GetDouble(3395)
         a(0).Gravity = BinaryResources.GetDouble(3410)
         a(0).SecondMoment = BinaryResources.GetDouble(3411)
-        a(0).LengthFactor = BinaryResources.GetDouble(310)
+        a(0).L = BinaryResources.GetDouble(310)
         a(0).Moment = BinaryResources.GetDouble(3412)
         a(0).SectionModulus = BinaryResources.GetDouble(2901)
         a(0).EnergyFactor = BinaryResources.GetDouble(3413)
@@ -549,15 +549,15 @@ Partial Module UnitConversions
         a(0).p = BinaryResources.GetInt(2)
         a(0).i = BinaryResources.GetInt(2)
         a(0).j = BinaryResources.GetInt(2)
-        a(0).l = 1
+        a(0).Code4 = 1
         a(0).rF = BinaryResources.GetInt(2)
         a(0).n = 1
         a(0).k = BinaryResources.GetInt(2)
         a(0).r = 1
-        a(0).Decimals = BinaryResources.GetInt(2)
+        a(0).h = BinaryResources.GetInt(2)
         a(0).q = BinaryResources.GetInt(3)
         a(0).o = BinaryResources.GetInt(15)
-        a(0).s = 1
+        a(0).Code11 = 1
         a(0).t = BinaryResources.GetInt(3)
 
         '======================
@@ -570,7 +570,7 @@ Partial Module UnitConversions
         a(1).DensityFactor = BinaryResources.GetDouble(3420)
         a(1).Gravity = BinaryResources.GetDouble(3320)
         a(1).SecondMoment = BinaryResources.GetDouble(3421)
-        a(1).LengthFactor = BinaryResources.GetDouble(448)
+        a(1).L = BinaryResources.GetDouble(448)
         a(1).Moment = BinaryResources.GetDouble(3422)
         a(1).SectionModulus = BinaryResources.GetDouble(3423)
         a(1).EnergyFactor = BinaryResources.GetDouble(3424)
@@ -584,16 +584,16 @@ Partial Module UnitConversions
         a(1).p = BinaryResources.GetInt(2)
         a(1).i = BinaryResources.GetInt(2)
         a(1).j = BinaryResources.GetInt(2)
-        a(1).l = 1
+        a(1).Code4 = 1
         a(1).rF = BinaryResources.GetInt(2)
         a(1).n = 1
         a(1).k = BinaryResources.GetInt(2)
         a(1).r = 1
-        a(1).Decimals = BinaryResources.GetInt(2)
+        a(1).h = BinaryResources.GetInt(2)
         a(1).q = BinaryResources.GetInt(3)
 
         a(1).o = BinaryResources.GetInt(15)
-        a(1).s = 1
+        a(1).Code11 = 1
         a(1).t = BinaryResources.GetInt(3)
 
     End Sub

@@ -29,7 +29,7 @@ Partial Module UnitConversions
         units(unitIndex).DensityFactor = BinaryResources.GetDouble(3420)
         units(unitIndex).Gravity = BinaryResources.GetDouble(3320)
         units(unitIndex).SecondMoment = BinaryResources.GetDouble(3421)
-        units(unitIndex).LengthFactor = BinaryResources.GetDouble(448)
+        units(unitIndex).L = BinaryResources.GetDouble(448)
         units(unitIndex).Moment = BinaryResources.GetDouble(3422)
         units(unitIndex).SectionModulus = BinaryResources.GetDouble(3423)
         units(unitIndex).EnergyFactor = BinaryResources.GetDouble(3424)
@@ -43,15 +43,15 @@ Partial Module UnitConversions
         units(unitIndex).p = BinaryResources.GetInt(2)
         units(unitIndex).i = BinaryResources.GetInt(2)
         units(unitIndex).j = BinaryResources.GetInt(2)
-        units(unitIndex).l = BinaryResources.GetInt(0)
+        units(unitIndex).Code4 = BinaryResources.GetInt(0)
         units(unitIndex).rF = BinaryResources.GetInt(2)
         units(unitIndex).n = BinaryResources.GetInt(0)
         units(unitIndex).k = BinaryResources.GetInt(2)
         units(unitIndex).r = BinaryResources.GetInt(0)
-        units(unitIndex).Decimals = BinaryResources.GetInt(2)
+        units(unitIndex).h = BinaryResources.GetInt(2)
         units(unitIndex).q = BinaryResources.GetInt(3)
         units(unitIndex).o = BinaryResources.GetInt(15)
-        units(unitIndex).s = BinaryResources.GetInt(0)
+        units(unitIndex).Code11 = BinaryResources.GetInt(0)
         units(unitIndex).t = BinaryResources.GetInt(3)
 
         unitIndex = BinaryResources.GetInt(0)
@@ -65,7 +65,7 @@ Partial Module UnitConversions
         units(unitIndex).DensityFactor = BinaryResources.GetDouble(9)
         units(unitIndex).Gravity = BinaryResources.GetDouble(9)
         units(unitIndex).SecondMoment = BinaryResources.GetDouble(9)
-        units(unitIndex).LengthFactor = BinaryResources.GetDouble(9)
+        units(unitIndex).L = BinaryResources.GetDouble(9)
         units(unitIndex).Moment = BinaryResources.GetDouble(9)
         units(unitIndex).SectionModulus = BinaryResources.GetDouble(9)
         units(unitIndex).EnergyFactor = BinaryResources.GetDouble(9)
@@ -77,15 +77,15 @@ Partial Module UnitConversions
         units(unitIndex).p = BinaryResources.GetInt(2)
         units(unitIndex).i = BinaryResources.GetInt(2)
         units(unitIndex).j = BinaryResources.GetInt(2)
-        units(unitIndex).l = BinaryResources.GetInt(0)
+        units(unitIndex).Code4 = BinaryResources.GetInt(0)
         units(unitIndex).rF = BinaryResources.GetInt(2)
         units(unitIndex).n = BinaryResources.GetInt(0)
         units(unitIndex).k = BinaryResources.GetInt(2)
         units(unitIndex).r = BinaryResources.GetInt(0)
-        units(unitIndex).Decimals = BinaryResources.GetInt(2)
+        units(unitIndex).h = BinaryResources.GetInt(2)
         units(unitIndex).q = BinaryResources.GetInt(3)
         units(unitIndex).o = BinaryResources.GetInt(15)
-        units(unitIndex).s = BinaryResources.GetInt(0)
+        units(unitIndex).Code11 = BinaryResources.GetInt(0)
         units(unitIndex).t = BinaryResources.GetInt(3)
 
         ' This block and the ones after it never assign Area, so Area here keeps whatever the slot
@@ -100,7 +100,7 @@ Partial Module UnitConversions
         units(unitIndex).DensityFactor = BinaryResources.GetDouble(9)
         units(unitIndex).Gravity = BinaryResources.GetDouble(240)
         units(unitIndex).SecondMoment = BinaryResources.GetDouble(3428)
-        units(unitIndex).LengthFactor = BinaryResources.GetDouble(9)
+        units(unitIndex).L = BinaryResources.GetDouble(9)
         units(unitIndex).Moment = BinaryResources.GetDouble(240)
         units(unitIndex).SectionModulus = BinaryResources.GetDouble(240)
         units(unitIndex).EnergyFactor = BinaryResources.GetDouble(3429)
@@ -115,15 +115,15 @@ Partial Module UnitConversions
         units(unitIndex).p = BinaryResources.GetInt(2)
         units(unitIndex).i = BinaryResources.GetInt(2)
         units(unitIndex).j = BinaryResources.GetInt(2)
-        units(unitIndex).l = BinaryResources.GetInt(0)
+        units(unitIndex).Code4 = BinaryResources.GetInt(0)
         units(unitIndex).rF = BinaryResources.GetInt(2)
         units(unitIndex).n = BinaryResources.GetInt(0)
         units(unitIndex).k = BinaryResources.GetInt(2)
         units(unitIndex).r = BinaryResources.GetInt(0)
-        units(unitIndex).Decimals = BinaryResources.GetInt(2)
+        units(unitIndex).h = BinaryResources.GetInt(2)
         units(unitIndex).q = BinaryResources.GetInt(3)
         units(unitIndex).o = BinaryResources.GetInt(15)
-        units(unitIndex).s = BinaryResources.GetInt(0)
+        units(unitIndex).Code11 = BinaryResources.GetInt(0)
         units(unitIndex).t = BinaryResources.GetInt(3)
 
         unitIndex = BinaryResources.GetInt(2)
@@ -136,7 +136,7 @@ Partial Module UnitConversions
         units(unitIndex).DensityFactor = BinaryResources.GetDouble(3430)
         units(unitIndex).Gravity = BinaryResources.GetDouble(885)
         units(unitIndex).SecondMoment = BinaryResources.GetDouble(9)
-        units(unitIndex).LengthFactor = BinaryResources.GetDouble(9)
+        units(unitIndex).L = BinaryResources.GetDouble(9)
         units(unitIndex).Moment = BinaryResources.GetDouble(885)
         units(unitIndex).SectionModulus = BinaryResources.GetDouble(885)
         units(unitIndex).EnergyFactor = BinaryResources.GetDouble(9)
@@ -148,15 +148,15 @@ Partial Module UnitConversions
         units(unitIndex).p = BinaryResources.GetInt(2)
         units(unitIndex).i = BinaryResources.GetInt(2)
         units(unitIndex).j = BinaryResources.GetInt(2)
-        units(unitIndex).l = BinaryResources.GetInt(0)
+        units(unitIndex).Code4 = BinaryResources.GetInt(0)
         units(unitIndex).rF = BinaryResources.GetInt(2)
         units(unitIndex).n = BinaryResources.GetInt(0)
         units(unitIndex).k = BinaryResources.GetInt(3)
         units(unitIndex).r = BinaryResources.GetInt(0)
-        units(unitIndex).Decimals = BinaryResources.GetInt(2)
+        units(unitIndex).h = BinaryResources.GetInt(2)
         units(unitIndex).q = BinaryResources.GetInt(3)
         units(unitIndex).o = BinaryResources.GetInt(2)
-        units(unitIndex).s = BinaryResources.GetInt(0)
+        units(unitIndex).Code11 = BinaryResources.GetInt(0)
         units(unitIndex).t = BinaryResources.GetInt(3)
 
 
@@ -170,7 +170,7 @@ Partial Module UnitConversions
         units(unitIndex).DensityFactor = BinaryResources.GetDouble(3431)
         units(unitIndex).Gravity = BinaryResources.GetDouble(1635)
         units(unitIndex).SecondMoment = BinaryResources.GetDouble(9)
-        units(unitIndex).LengthFactor = BinaryResources.GetDouble(9)
+        units(unitIndex).L = BinaryResources.GetDouble(9)
         units(unitIndex).Moment = BinaryResources.GetDouble(1635)
         units(unitIndex).SectionModulus = BinaryResources.GetDouble(1635)
         units(unitIndex).EnergyFactor = BinaryResources.GetDouble(9)
@@ -182,15 +182,15 @@ Partial Module UnitConversions
         units(unitIndex).p = BinaryResources.GetInt(2)
         units(unitIndex).i = BinaryResources.GetInt(2)
         units(unitIndex).j = BinaryResources.GetInt(2)
-        units(unitIndex).l = BinaryResources.GetInt(0)
+        units(unitIndex).Code4 = BinaryResources.GetInt(0)
         units(unitIndex).rF = BinaryResources.GetInt(2)
         units(unitIndex).n = BinaryResources.GetInt(0)
         units(unitIndex).k = BinaryResources.GetInt(2)
         units(unitIndex).r = BinaryResources.GetInt(0)
-        units(unitIndex).Decimals = BinaryResources.GetInt(2)
+        units(unitIndex).h = BinaryResources.GetInt(2)
         units(unitIndex).q = BinaryResources.GetInt(3)
         units(unitIndex).o = BinaryResources.GetInt(15)
-        units(unitIndex).s = BinaryResources.GetInt(0)
+        units(unitIndex).Code11 = BinaryResources.GetInt(0)
         units(unitIndex).t = BinaryResources.GetInt(3)
 
 
@@ -204,7 +204,7 @@ Partial Module UnitConversions
         units(unitIndex).DensityFactor = BinaryResources.GetDouble(9)
         units(unitIndex).Gravity = BinaryResources.GetDouble(9)
         units(unitIndex).SecondMoment = BinaryResources.GetDouble(308)
-        units(unitIndex).LengthFactor = BinaryResources.GetDouble(9)
+        units(unitIndex).L = BinaryResources.GetDouble(9)
         units(unitIndex).Moment = BinaryResources.GetDouble(9)
         units(unitIndex).SectionModulus = BinaryResources.GetDouble(9)
         units(unitIndex).EnergyFactor = BinaryResources.GetDouble(320)
@@ -216,15 +216,15 @@ Partial Module UnitConversions
         units(unitIndex).p = BinaryResources.GetInt(17)
         units(unitIndex).i = BinaryResources.GetInt(17)
         units(unitIndex).j = BinaryResources.GetInt(17)
-        units(unitIndex).l = BinaryResources.GetInt(0)
+        units(unitIndex).Code4 = BinaryResources.GetInt(0)
         units(unitIndex).rF = BinaryResources.GetInt(2)
         units(unitIndex).n = BinaryResources.GetInt(0)
         units(unitIndex).k = BinaryResources.GetInt(2)
         units(unitIndex).r = BinaryResources.GetInt(17)
-        units(unitIndex).Decimals = BinaryResources.GetInt(2)
+        units(unitIndex).h = BinaryResources.GetInt(2)
         units(unitIndex).q = BinaryResources.GetInt(3)
         units(unitIndex).o = BinaryResources.GetInt(2)
-        units(unitIndex).s = BinaryResources.GetInt(17)
+        units(unitIndex).Code11 = BinaryResources.GetInt(17)
         units(unitIndex).t = BinaryResources.GetInt(3)
 
         unitIndex = BinaryResources.GetInt(17)
@@ -237,7 +237,7 @@ Partial Module UnitConversions
         units(unitIndex).DensityFactor = BinaryResources.GetDouble(9)
         units(unitIndex).Gravity = BinaryResources.GetDouble(9)
         units(unitIndex).SecondMoment = BinaryResources.GetDouble(3428)
-        units(unitIndex).LengthFactor = BinaryResources.GetDouble(9)
+        units(unitIndex).L = BinaryResources.GetDouble(9)
         units(unitIndex).Moment = BinaryResources.GetDouble(9)
         units(unitIndex).SectionModulus = BinaryResources.GetDouble(9)
         units(unitIndex).EnergyFactor = BinaryResources.GetDouble(3429)
@@ -249,15 +249,15 @@ Partial Module UnitConversions
         units(unitIndex).p = BinaryResources.GetInt(2)
         units(unitIndex).i = BinaryResources.GetInt(2)
         units(unitIndex).j = BinaryResources.GetInt(2)
-        units(unitIndex).l = BinaryResources.GetInt(0)
+        units(unitIndex).Code4 = BinaryResources.GetInt(0)
         units(unitIndex).rF = BinaryResources.GetInt(2)
         units(unitIndex).n = BinaryResources.GetInt(0)
         units(unitIndex).k = BinaryResources.GetInt(2)
         units(unitIndex).r = BinaryResources.GetInt(0)
-        units(unitIndex).Decimals = BinaryResources.GetInt(2)
+        units(unitIndex).h = BinaryResources.GetInt(2)
         units(unitIndex).q = BinaryResources.GetInt(3)
         units(unitIndex).o = BinaryResources.GetInt(15)
-        units(unitIndex).s = BinaryResources.GetInt(0)
+        units(unitIndex).Code11 = BinaryResources.GetInt(0)
         units(unitIndex).t = BinaryResources.GetInt(3)
 
 
@@ -289,7 +289,7 @@ Partial Module UnitConversions
             .DensityFactor = targetUnit.DensityFactor / sourceUnit.DensityFactor
             .Gravity = targetUnit.Gravity / sourceUnit.Gravity
             .SecondMoment = targetUnit.SecondMoment / sourceUnit.SecondMoment
-            .LengthFactor = targetUnit.LengthFactor / sourceUnit.LengthFactor
+            .L = targetUnit.L / sourceUnit.L
             .Moment = targetUnit.Moment / sourceUnit.Moment
             .SectionModulus = targetUnit.SectionModulus / sourceUnit.SectionModulus
             .EnergyFactor = targetUnit.EnergyFactor / sourceUnit.EnergyFactor
@@ -398,7 +398,7 @@ Partial Module UnitConversions
     End Function
     Public Function DetermineUnitConvertorLength(ByRef targetUnit As UnitConversion, ByRef sourceUnit As UnitConversion) As Double
 
-        Return targetUnit.LengthFactor / sourceUnit.LengthFactor
+        Return targetUnit.L / sourceUnit.L
 
     End Function
     Public Function DetermineUnitConvertorFy(ByRef targetUnit As Integer, ByRef sourceUnit As Integer) As Double

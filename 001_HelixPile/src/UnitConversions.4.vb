@@ -434,9 +434,9 @@ Partial Module UnitConversions
                 .Astrand = Math.Round(.Astrand, myunit.m)
                 .Afix = Math.Round(.Afix, myunit.m)
                 .Ixx = Math.Round(.Ixx, myunit.r + 2)
-                .Sxx = Math.Round(.Sxx, myunit.s + 2)
-                .Efix = Math.Round(.Efix, myunit.l)
-                .Efree = Math.Round(.Efree, myunit.l)
+                .Sxx = Math.Round(.Sxx, myunit.Code11 + 2)
+                .Efix = Math.Round(.Efix, myunit.Code4)
+                .Efree = Math.Round(.Efree, myunit.Code4)
                 .ConcreteStrength = Math.Round(.ConcreteStrength, myunit.n)
                 .YieldStrength = Math.Round(.YieldStrength, myunit.n)
                 .Pressure = Math.Round(.Pressure, 2)
@@ -462,11 +462,11 @@ Partial Module UnitConversions
 
             For j = 0 To nstg
 
-                .PxLoads(j) *= (myunit.PoissonRatio / myunit.LengthFactor)
-                .PzLoads(j) *= (myunit.PoissonRatio / myunit.LengthFactor)
-                .ZPositions(j) *= (myunit.LengthFactor)
+                .PxLoads(j) *= (myunit.PoissonRatio / myunit.L)
+                .PzLoads(j) *= (myunit.PoissonRatio / myunit.L)
+                .ZPositions(j) *= (myunit.L)
             Next
-            .XPosition *= (myunit.LengthFactor)
+            .XPosition *= (myunit.L)
 
 
             If ModifyValues Then
@@ -474,9 +474,9 @@ Partial Module UnitConversions
 
                     .PxLoads(j) = Math.Round(.PxLoads(j), 2)
                     .PzLoads(j) = Math.Round(.PzLoads(j), 2)
-                    .ZPositions(j) = Math.Round(.ZPositions(j), myunit.Decimals + 1)
+                    .ZPositions(j) = Math.Round(.ZPositions(j), myunit.h + 1)
                 Next
-                .XPosition = Math.Round(.XPosition, myunit.Decimals)
+                .XPosition = Math.Round(.XPosition, myunit.h)
 
             End If
 
@@ -491,12 +491,12 @@ Partial Module UnitConversions
 
         numb = BR.Nlayers()
 
-        BR.X *= myunit.LengthFactor
-        BR.Y *= myunit.LengthFactor
-        BR.Z *= myunit.LengthFactor
+        BR.X *= myunit.L
+        BR.Y *= myunit.L
+        BR.Z *= myunit.L
 
         For i = 1 To numb
-            BR.Layers(i).EL *= myunit.LengthFactor
+            BR.Layers(i).EL *= myunit.L
         Next
 
         If ModifyValues Then
@@ -526,14 +526,14 @@ Partial Module UnitConversions
         For i = 0 To numbN
             For j = 0 To numbA
 
-                fna(i, j).H *= myunit.LengthFactor
-                fna(i, j).Cohesion *= myunit.LengthFactor
-                fna(i, j).Azimuth *= myunit.LengthFactor
+                fna(i, j).H *= myunit.L
+                fna(i, j).Cohesion *= myunit.L
+                fna(i, j).Azimuth *= myunit.L
                 fna(i, j).Cross *= myunit.SectionModulus
                 fna(i, j).kx *= myunit.Dx
                 fna(i, j).ky *= myunit.Dx
-                fna(i, j).X *= myunit.LengthFactor
-                fna(i, j).Y *= myunit.LengthFactor
+                fna(i, j).X *= myunit.L
+                fna(i, j).Y *= myunit.L
 
             Next
         Next
@@ -542,9 +542,9 @@ Partial Module UnitConversions
 
             For i = 0 To numbN
                 For j = 0 To numbA
-                    fna(i, j).H = Math.Round(fna(i, j).H, myunit.Decimals)
-                    fna(i, j).Cohesion = Math.Round(fna(i, j).Cohesion, myunit.Decimals)
-                    fna(i, j).Azimuth = Math.Round(fna(i, j).Azimuth, myunit.Decimals)
+                    fna(i, j).H = Math.Round(fna(i, j).H, myunit.h)
+                    fna(i, j).Cohesion = Math.Round(fna(i, j).Cohesion, myunit.h)
+                    fna(i, j).Azimuth = Math.Round(fna(i, j).Azimuth, myunit.h)
                     fna(i, j).Cross = Math.Round(fna(i, j).Cross, myunit.o)
                     fna(i, j).kx = Math.Round(fna(i, j).kx, 20)
                     fna(i, j).ky = Math.Round(fna(i, j).ky, 20)
@@ -563,10 +563,10 @@ Partial Module UnitConversions
     Public Sub ModifyUnits_ProjectInfo(ByRef prf As ProjectInfoHelper.ProjectInfo2, ByVal myunit As UnitConversion, ModifyValues As Boolean)
         With prf
 
-            .Left *= myunit.LengthFactor
-            .Right *= myunit.LengthFactor
-            .Top *= myunit.LengthFactor
-            .Bottom *= myunit.LengthFactor
+            .Left *= myunit.L
+            .Right *= myunit.L
+            .Top *= myunit.L
+            .Bottom *= myunit.L
 
             If ModifyValues Then
                 .Left = Math.Round(.Left, 2)

@@ -12,12 +12,12 @@ Partial Module UnitConversions
         ' These properties take the length factor in the denominator, so they are converted as
         ' quantities per unit length. With an area factor of 100 and a length factor of 10, each
         ' value grows tenfold.
-        sheet_pile.Area *= newunits.CrossSectionArea / newunits.LengthFactor
-        sheet_pile.Ixx *= newunits.SecondMoment / newunits.LengthFactor
-        sheet_pile.Sxx *= newunits.EnergyFactor / newunits.LengthFactor
+        sheet_pile.Area *= newunits.CrossSectionArea / newunits.L
+        sheet_pile.Ixx *= newunits.SecondMoment / newunits.L
+        sheet_pile.Sxx *= newunits.EnergyFactor / newunits.L
         ' A Zxx at or below the GetDouble(8) threshold is neither scaled nor rounded, so it passes
         ' through both steps unchanged.
-        If sheet_pile.Zxx > GetDouble(8) Then sheet_pile.Zxx *= newunits.EnergyFactor / newunits.LengthFactor
+        If sheet_pile.Zxx > GetDouble(8) Then sheet_pile.Zxx *= newunits.EnergyFactor / newunits.L
         sheet_pile.Mass *= newunits.Weight
 
         ' Rounding is for display only, and each kind of quantity takes its own decimal count from
@@ -29,8 +29,8 @@ Partial Module UnitConversions
             sheet_pile.Tw = Math.Round(sheet_pile.Tw, newunits.i)
             sheet_pile.Area = Math.Round(sheet_pile.Area, newunits.m)
             sheet_pile.Ixx = Math.Round(sheet_pile.Ixx, newunits.r)
-            sheet_pile.Sxx = Math.Round(sheet_pile.Sxx, newunits.s)
-            If sheet_pile.Zxx > GetDouble(8) Then sheet_pile.Zxx = Math.Round(sheet_pile.Zxx, newunits.s)
+            sheet_pile.Sxx = Math.Round(sheet_pile.Sxx, newunits.Code11)
+            If sheet_pile.Zxx > GetDouble(8) Then sheet_pile.Zxx = Math.Round(sheet_pile.Zxx, newunits.Code11)
             sheet_pile.Mass = Math.Round(sheet_pile.Mass, newunits.t)
         End If
 
@@ -62,8 +62,8 @@ Partial Module UnitConversions
         steel_strut.BeamData.Zxx *= newunits.SecondMoment / newunits.D
         steel_strut.BeamData.Zyy *= newunits.SecondMoment / newunits.D
 
-        steel_strut.UnbracedLength *= newunits.LengthFactor
-        steel_strut.Hspace *= newunits.LengthFactor
+        steel_strut.UnbracedLength *= newunits.L
+        steel_strut.Hspace *= newunits.L
 
         steel_strut.BeamData.W *= newunits.Weight
         steel_strut.BeamData.E *= newunits.E
@@ -91,17 +91,17 @@ Partial Module UnitConversions
             steel_strut.BeamData.Ixx = Math.Round(steel_strut.BeamData.Ixx, newunits.r)
             steel_strut.BeamData.Iyy = Math.Round(steel_strut.BeamData.Iyy, newunits.r)
             steel_strut.BeamData.J = Math.Round(steel_strut.BeamData.J, newunits.r)
-            steel_strut.BeamData.Sxx = Math.Round(steel_strut.BeamData.Sxx, newunits.s)
-            steel_strut.BeamData.Syy = Math.Round(steel_strut.BeamData.Syy, newunits.s)
-            steel_strut.BeamData.Zxx = Math.Round(steel_strut.BeamData.Zxx, newunits.s)
-            steel_strut.BeamData.Zyy = Math.Round(steel_strut.BeamData.Zyy, newunits.s)
+            steel_strut.BeamData.Sxx = Math.Round(steel_strut.BeamData.Sxx, newunits.Code11)
+            steel_strut.BeamData.Syy = Math.Round(steel_strut.BeamData.Syy, newunits.Code11)
+            steel_strut.BeamData.Zxx = Math.Round(steel_strut.BeamData.Zxx, newunits.Code11)
+            steel_strut.BeamData.Zyy = Math.Round(steel_strut.BeamData.Zyy, newunits.Code11)
             ' Lengths along the strut round to newunits.Decimals, not to the section-dimension
             ' count i.
-            steel_strut.UnbracedLength = Math.Round(steel_strut.UnbracedLength, newunits.Decimals)
-            steel_strut.Hspace = Math.Round(steel_strut.Hspace, newunits.Decimals)
+            steel_strut.UnbracedLength = Math.Round(steel_strut.UnbracedLength, newunits.h)
+            steel_strut.Hspace = Math.Round(steel_strut.Hspace, newunits.h)
 
             steel_strut.BeamData.W = Math.Round(steel_strut.BeamData.W, newunits.t)
-            steel_strut.BeamData.E = Math.Round(steel_strut.BeamData.E, newunits.l)
+            steel_strut.BeamData.E = Math.Round(steel_strut.BeamData.E, newunits.Code4)
         End If
 
     End Sub
@@ -353,29 +353,29 @@ Partial Module UnitConversions
 
             ' The whole layer is copied first, and the mode switch below only overrides cohesion
             ' and friction angle. Layers of other soil types keep their reported values.
-            prof_boring(ds_boring.Layers(asimp).a).CopyTo(SoilAt_XYZ_BASE, GetInt(1) <> 0, GetInt(1) <> 0)
-            If prof_boring(ds_boring.Layers(asimp).a).SoilType <> GetInt(0) Then GoTo PRESERVEREPORTEDFR
+            prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).CopyTo(SoilAt_XYZ_BASE, GetInt(1) <> 0, GetInt(1) <> 0)
+            If prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).SoilType <> GetInt(0) Then GoTo PRESERVEREPORTEDFR
             'in the first order... automatically adjust them for undrained responses where appropriate
             Select Case runi.UndrainedAnalysis
                 Case 0 'base
-                    SoilAt_XYZ_BASE.Cohesion = prof_boring(ds_boring.Layers(asimp).a).Cohesion
-                    SoilAt_XYZ_BASE.FrictionAngle = prof_boring(ds_boring.Layers(asimp).a).FrictionAngle
+                    SoilAt_XYZ_BASE.Cohesion = prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).Cohesion
+                    SoilAt_XYZ_BASE.FrictionAngle = prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).FrictionAngle
                     GoTo PRESERVEREPORTEDFR
                 Case 1 'undrained
                     SoilAt_XYZ_BASE.FrictionAngle = GetDouble(8)
-                    SoilAt_XYZ_BASE.Cohesion = prof_boring(ds_boring.Layers(asimp).a).UndrainedShearStrength
+                    SoilAt_XYZ_BASE.Cohesion = prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).UndrainedShearStrength
                     GoTo PRESERVEREPORTEDFR
                 ' A layer not flagged as undrained falls through with its copied drained values.
                 ' Unlisted modes do the same.
                 Case 2 'if it is undrained, only
-                    If prof_boring(ds_boring.Layers(asimp).a).IsUndrained = True Then
+                    If prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).IsUndrained = True Then
                         SoilAt_XYZ_BASE.FrictionAngle = GetDouble(8)
-                        SoilAt_XYZ_BASE.Cohesion = prof_boring(ds_boring.Layers(asimp).a).UndrainedShearStrength
+                        SoilAt_XYZ_BASE.Cohesion = prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).UndrainedShearStrength
                         GoTo PRESERVEREPORTEDFR
                     End If
                 Case 3 ' if it is undrained..
-                    SoilAt_XYZ_BASE.FrictionAngle = prof_boring(ds_boring.Layers(asimp).a).FRu
-                    SoilAt_XYZ_BASE.Cohesion = prof_boring(ds_boring.Layers(asimp).a).UndrainedShearStrength
+                    SoilAt_XYZ_BASE.FrictionAngle = prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).FRu
+                    SoilAt_XYZ_BASE.Cohesion = prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).UndrainedShearStrength
                     GoTo PRESERVEREPORTEDFR
             End Select
 PRESERVEREPORTEDFR:
@@ -422,14 +422,14 @@ PRESERVEREPORTEDFR:
             ' _dcoh follows the same mode switch as the strength choice above. Cohesion that was
             ' replaced by undrained shear strength is divided by the Su factor, and drained
             ' cohesion by the C factor.
-            If prof_boring(ds_boring.Layers(asimp).a).SoilType = GetInt(0) Then
+            If prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).SoilType = GetInt(0) Then
                 Select Case runi.UndrainedAnalysis
                     Case 0 'base
                         _dcoh = _dc
                     Case 1 'undrained
                         _dcoh = _dsu
                     Case 2 'if it is undrained, only
-                        If prof_boring(ds_boring.Layers(asimp).a).IsUndrained = True Then
+                        If prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).IsUndrained = True Then
                             _dcoh = _dsu
                         Else
                             _dcoh = _dc
@@ -455,7 +455,7 @@ PRESERVEREPORTEDFR:
 
             ' This swap must stay after the constant-volume and peak angles above, which need the
             ' friction factor. In this mode only FrictionAngle gets the Su factor.
-            If prof_boring(ds_boring.Layers(asimp).a).SoilType = GetInt(0) And runi.UndrainedAnalysis = GetInt(2) Then _dfr = _dsu
+            If prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).SoilType = GetInt(0) And runi.UndrainedAnalysis = GetInt(2) Then _dfr = _dsu
             SoilAt_XYZ_BASE.FrictionAngle = Math.Atan(Math.Tan(SoilAt_XYZ_BASE.FrictionAngle * GetDouble(10) / GetDouble(90)) / _dfr) * GetDouble(90) / GetDouble(10)
             SoilAt_XYZ_BASE.Cohesion = SoilAt_XYZ_BASE.Cohesion / _dcoh
         Else
@@ -471,14 +471,14 @@ PRESERVEREPORTEDFR:
                 _dc = Pgrid.Cases(GetInt(1)).F_C
                 _dsu = Pgrid.Cases(GetInt(1)).F_Su
 
-                If prof_boring(ds_boring.Layers(asimp).a).SoilType = GetInt(0) Then
+                If prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).SoilType = GetInt(0) Then
                     Select Case runi.UndrainedAnalysis
                         Case 0 'base
                             _dcoh = _dc
                         Case 1 'undrained
                             _dcoh = _dsu
                         Case 2 'if it is undrained, only
-                            If prof_boring(ds_boring.Layers(asimp).a).IsUndrained = True Then
+                            If prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).IsUndrained = True Then
                                 _dcoh = _dsu
                             Else
                                 _dcoh = _dc
@@ -494,7 +494,7 @@ PRESERVEREPORTEDFR:
                     _dcoh = _dc
                 End If
 
-                If prof_boring(ds_boring.Layers(asimp).a).SoilType = GetInt(0) And runi.UndrainedAnalysis = GetInt(2) Then _dfr = _dsu
+                If prof_boring(ds_boring.Layers(asimp).SoilTypeIndex).SoilType = GetInt(0) And runi.UndrainedAnalysis = GetInt(2) Then _dfr = _dsu
                 SoilAt_XYZ_BASE.FrictionAngle = Math.Atan(Math.Tan(SoilAt_XYZ_BASE.FrictionAngle * GetDouble(10) / GetDouble(90)) / _dfr) * GetDouble(90) / GetDouble(10)
                 SoilAt_XYZ_BASE.Cohesion = SoilAt_XYZ_BASE.Cohesion / _dcoh
             End If

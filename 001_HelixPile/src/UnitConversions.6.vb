@@ -29,37 +29,37 @@ Partial Module UnitConversions
             For n = BinaryResources.GetInt(0) To boring.Nlayers Step BinaryResources.GetInt(0)
                 If elevation < boring.Layers(n).EL Then layerIndex = n
             Next
-            soils.Item(boring.Layers(layerIndex).a).CopyTo(soil, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
-            If soils.Item(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) Then
+            soils.Item(boring.Layers(layerIndex).SoilTypeIndex).CopyTo(soil, BinaryResources.GetInt(1) <> 0, BinaryResources.GetInt(1) <> 0)
+            If soils.Item(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                 ' Mode 0 keeps drained c and phi. Mode 1 replaces phi with a constant and c with
                 ' Su. Mode 2 does the same only for layers flagged IsUndrained. Mode 3 pairs FRu
                 ' with Su.
                 Select Case section.Walls(BinaryResources.GetInt(1)).Stages(stage).UndrainedAnalysis
                     Case Is = 0 'Frictional
-                        soil.Cohesion = soils.Item(boring.Layers(layerIndex).a).Cohesion
-                        soil.FrictionAngle = soils.Item(boring.Layers(layerIndex).a).FrictionAngle
+                        soil.Cohesion = soils.Item(boring.Layers(layerIndex).SoilTypeIndex).Cohesion
+                        soil.FrictionAngle = soils.Item(boring.Layers(layerIndex).SoilTypeIndex).FrictionAngle
                     Case Is = 1
                         soil.FrictionAngle = BinaryResources.GetDouble(8)
-                        soil.Cohesion = soils.Item(boring.Layers(layerIndex).a).UndrainedShearStrength
+                        soil.Cohesion = soils.Item(boring.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength
                         ' adjustSu is set only in the two modes that use Su on its own. The
                         ' coupled mode never triggers the Su profile adjustment below.
                         adjustSu = BinaryResources.GetInt(0) <> 0
                     Case Is = 2
-                        If soils.Item(boring.Layers(layerIndex).a).IsUndrained Then
+                        If soils.Item(boring.Layers(layerIndex).SoilTypeIndex).IsUndrained Then
                             soil.FrictionAngle = BinaryResources.GetDouble(8)
-                            soil.Cohesion = soils.Item(boring.Layers(layerIndex).a).UndrainedShearStrength
+                            soil.Cohesion = soils.Item(boring.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength
                             adjustSu = BinaryResources.GetInt(0) <> 0
                         End If
                     Case Is = 3 'coupled
-                        soil.FrictionAngle = soils.Item(boring.Layers(layerIndex).a).FRu
-                        soil.Cohesion = soils.Item(boring.Layers(layerIndex).a).UndrainedShearStrength
+                        soil.FrictionAngle = soils.Item(boring.Layers(layerIndex).SoilTypeIndex).FRu
+                        soil.Cohesion = soils.Item(boring.Layers(layerIndex).SoilTypeIndex).UndrainedShearStrength
                 End Select
 
                 ' Su profiles are applied to the unfactored strength; the partial factors come
                 ' later.
                 If section.SuProfileTags.Count > BinaryResources.GetInt(1) Then
                     If adjustSu = True Then
-                        AdjustForSoilSuProfiles(soil, boring.Layers(layerIndex).a, stage, boring, section, elevation, project.SuProfiles)
+                        AdjustForSoilSuProfiles(soil, boring.Layers(layerIndex).SoilTypeIndex, stage, boring, section, elevation, project.SuProfiles)
                     End If
                 End If
 
@@ -117,14 +117,14 @@ Partial Module UnitConversions
 
             ' The mode read here comes from a fixed stage entry, not from the stage passed in, so
             ' it can differ from the mode used to pick the strengths above.
-            If soils.Item(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) Then
+            If soils.Item(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                 Select Case section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UndrainedAnalysis
                     Case Is = 0
                         cohesionFactor = cFactor
                     Case Is = 1
                         cohesionFactor = suFactor
                     Case Is = 2
-                        If soils.Item(boring.Layers(layerIndex).a).IsUndrained Then
+                        If soils.Item(boring.Layers(layerIndex).SoilTypeIndex).IsUndrained Then
                             cohesionFactor = suFactor
                         Else
                             cohesionFactor = cFactor
@@ -151,7 +151,7 @@ Partial Module UnitConversions
             ' frFactor is swapped for suFactor only after the constant volume and peak angles have
             ' been factored. In this mode only FrictionAngle gets the undrained factor, so moving
             ' this block up would change the other two angles as well.
-            If soils.Item(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) And section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UndrainedAnalysis = BinaryResources.GetInt(2) Then
+            If soils.Item(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) And section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UndrainedAnalysis = BinaryResources.GetInt(2) Then
                 frFactor = suFactor
             End If
             soil.FrictionAngle = Math.Atan(Math.Tan(soil.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frFactor) * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10)
@@ -179,14 +179,14 @@ TestFactors:
                     cFactor = codes.Cases(BinaryResources.GetInt(1)).F_CnailM
                     suFactor = codes.Cases(BinaryResources.GetInt(1)).F_SuNailM
                 End If
-                If soils.Item(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) Then
+                If soils.Item(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                     Select Case section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UndrainedAnalysis
                         Case Is = 0
                             cohesionFactor = cFactor
                         Case Is = 1
                             cohesionFactor = suFactor
                         Case Is = 2
-                            If soils.Item(boring.Layers(layerIndex).a).IsUndrained Then
+                            If soils.Item(boring.Layers(layerIndex).SoilTypeIndex).IsUndrained Then
                                 cohesionFactor = suFactor
                             Else
                                 cohesionFactor = cFactor
@@ -203,7 +203,7 @@ TestFactors:
                     soil.FRpeak = Math.Atan(Math.Tan(soil.FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / frFactor) * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10)
                 End If
 
-                If soils.Item(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) And section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UndrainedAnalysis = BinaryResources.GetInt(2) Then
+                If soils.Item(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) And section.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).UndrainedAnalysis = BinaryResources.GetInt(2) Then
                     frFactor = suFactor
                 End If
 
@@ -253,7 +253,7 @@ ApplyFriction:
                 ' from an equivalent boring.
                 Dim layerIndex As Integer = SurfaceLineModule.LayerIndexAtEL(boring, elevation)
                 If layerIndex > BinaryResources.GetInt(1) And soil.IsUndrainedState(section.Stages(stage).UndrainedAnalysis) Then
-                    AdjustForSoilSuProfiles(soil, boring.Layers(layerIndex).a, stage, boring, section, elevation, CountryLookup.Project3D.SuProfiles)
+                    AdjustForSoilSuProfiles(soil, boring.Layers(layerIndex).SoilTypeIndex, stage, boring, section, elevation, CountryLookup.Project3D.SuProfiles)
                 End If
             End If
         End If
@@ -282,7 +282,7 @@ ApplyFriction:
             If section.SuProfileTags.Count > BinaryResources.GetInt(1) Then
                 Dim layerIndex As Integer = SurfaceLineModule.LayerIndexAtEL(boring, elevation)
                 If layerIndex > BinaryResources.GetInt(1) And soil.IsUndrainedState(section.Stages(stage).UndrainedAnalysis) Then
-                    AdjustForSoilSuProfiles(soil, boring.Layers(layerIndex).a, stage, boring, section, elevation, CountryLookup.Project3D.SuProfiles)
+                    AdjustForSoilSuProfiles(soil, boring.Layers(layerIndex).SoilTypeIndex, stage, boring, section, elevation, CountryLookup.Project3D.SuProfiles)
                 End If
             End If
         End If
@@ -482,7 +482,7 @@ ApplyFriction:
                             result = Math.Min(result, soil.UndrainedShearStrength)
                             result = Math.Max(result, BinaryResources.GetDouble(8))
                         Case 2
-                            If soils.Item(boring.Layers(layerIndex).a).IsUndrained Then
+                            If soils.Item(boring.Layers(layerIndex).SoilTypeIndex).IsUndrained Then
                                 result = soil.SuStart + soil.fClaySVEslope * sveValue / section.ProjectInfo.w
                                 result = Math.Min(result, soil.UndrainedShearStrength)
                                 result = Math.Max(result, BinaryResources.GetDouble(8))
@@ -504,7 +504,7 @@ ApplyFriction:
             ' The divisor starts at the default. Non-clay layers, and undrained-flagged modes
             ' where the layer is drained, are divided by that default.
             divisor = BinaryResources.GetDouble(9)
-            If soils.Item(boring.Layers(layerIndex).a).SoilType = BinaryResources.GetInt(0) Then
+            If soils.Item(boring.Layers(layerIndex).SoilTypeIndex).SoilType = BinaryResources.GetInt(0) Then
                 Select Case stageSettings.UndrainedAnalysis
                     Case 0
                         divisor = drainedFactor

@@ -22,29 +22,29 @@ Partial Friend Module UnitConversions
             For i = 1 To Geometry.Nlayers()
                 If Y < Geometry.EL(i) Then TopLayer = i
             Next i
-            SoilAt_XYZ_BASE = SoilColl(Geometry.Layers(TopLayer).SoilIndex).Clone(False, False)
-            If SoilColl(Geometry.Layers(TopLayer).SoilIndex).SoilType = 1 Then
+            SoilAt_XYZ_BASE = SoilColl(Geometry.Layers(TopLayer).SoilTypeIndex).Clone(False, False)
+            If SoilColl(Geometry.Layers(TopLayer).SoilTypeIndex).SoilType = 1 Then
                 Select Case Stage.Stages(Stg_i).UndrainedAnalysis
                     Case 0
-                        SoilAt_XYZ_BASE.Cohesion = SoilColl(Geometry.Layers(TopLayer).SoilIndex).Cohesion
-                        SoilAt_XYZ_BASE.FrictionAngle = SoilColl(Geometry.Layers(TopLayer).SoilIndex).FrictionAngle
+                        SoilAt_XYZ_BASE.Cohesion = SoilColl(Geometry.Layers(TopLayer).SoilTypeIndex).Cohesion
+                        SoilAt_XYZ_BASE.FrictionAngle = SoilColl(Geometry.Layers(TopLayer).SoilTypeIndex).FrictionAngle
                     Case 1
                         SoilAt_XYZ_BASE.FrictionAngle = 0
-                        SoilAt_XYZ_BASE.Cohesion = SoilColl(Geometry.Layers(TopLayer).SoilIndex).UndrainedShearStrength
+                        SoilAt_XYZ_BASE.Cohesion = SoilColl(Geometry.Layers(TopLayer).SoilTypeIndex).UndrainedShearStrength
                         doGoOn = True
                     Case 2
-                        If SoilColl(Geometry.Layers(TopLayer).SoilIndex).IsUndrained = True Then
+                        If SoilColl(Geometry.Layers(TopLayer).SoilTypeIndex).IsUndrained = True Then
                             SoilAt_XYZ_BASE.FrictionAngle = 0
-                            SoilAt_XYZ_BASE.Cohesion = SoilColl(Geometry.Layers(TopLayer).SoilIndex).UndrainedShearStrength
+                            SoilAt_XYZ_BASE.Cohesion = SoilColl(Geometry.Layers(TopLayer).SoilTypeIndex).UndrainedShearStrength
                             doGoOn = True
                         End If
                     Case 3
-                        SoilAt_XYZ_BASE.FrictionAngle = SoilColl(Geometry.Layers(TopLayer).SoilIndex).FRu
-                        SoilAt_XYZ_BASE.Cohesion = SoilColl(Geometry.Layers(TopLayer).SoilIndex).UndrainedShearStrength
+                        SoilAt_XYZ_BASE.FrictionAngle = SoilColl(Geometry.Layers(TopLayer).SoilTypeIndex).FRu
+                        SoilAt_XYZ_BASE.Cohesion = SoilColl(Geometry.Layers(TopLayer).SoilTypeIndex).UndrainedShearStrength
                 End Select
                 If Stage.SuProfileTags.Count > 0 Then
                     If doGoOn = True Then
-                        AdjustForSoilSuProfiles(SoilAt_XYZ_BASE, Geometry.Layers(TopLayer).SoilIndex, Stg_i, Geometry, Stage, Y, CountryLookup.Project3D.SuProfiles)
+                        AdjustForSoilSuProfiles(SoilAt_XYZ_BASE, Geometry.Layers(TopLayer).SoilTypeIndex, Stg_i, Geometry, Stage, Y, CountryLookup.Project3D.SuProfiles)
                     End If
                 End If
             End If
@@ -67,14 +67,14 @@ Partial Friend Module UnitConversions
                         F_PL = SoilCodeDefaults.Columns(Stage.Stages(Stg_i).SoilCode_Index).Cases(Stage.Stages(Stg_i).SoilCode_Case).F_PL
                     End If
                 End If
-                If SoilColl(Geometry.Layers(TopLayer).SoilIndex).SoilType = 1 Then
+                If SoilColl(Geometry.Layers(TopLayer).SoilTypeIndex).SoilType = 1 Then
                     Select Case Stage.Stages(0).UndrainedAnalysis
                         Case 0
                             MultFact = F_C
                         Case 1
                             MultFact = F_Su
                         Case 2
-                            If SoilColl(Geometry.Layers(TopLayer).SoilIndex).IsUndrained = True Then
+                            If SoilColl(Geometry.Layers(TopLayer).SoilTypeIndex).IsUndrained = True Then
                                 MultFact = F_Su
                             End If
                     End Select
@@ -104,14 +104,14 @@ Partial Friend Module UnitConversions
                         F_C = CDS.Cases(0).F_CnailM
                         F_Su = CDS.Cases(0).F_SuNailM
                     End If
-                    If SoilColl(Geometry.Layers(TopLayer).SoilIndex).SoilType = 1 Then
+                    If SoilColl(Geometry.Layers(TopLayer).SoilTypeIndex).SoilType = 1 Then
                         Select Case Stage.Stages(0).UndrainedAnalysis
                             Case 0
                                 MultFact = F_C
                             Case 1
                                 MultFact = F_Su
                             Case 2
-                                If SoilColl(Geometry.Layers(TopLayer).SoilIndex).IsUndrained = True Then
+                                If SoilColl(Geometry.Layers(TopLayer).SoilTypeIndex).IsUndrained = True Then
                                     MultFact = F_Su
                                 End If
                         End Select
@@ -179,7 +179,7 @@ Partial Friend Module UnitConversions
                 If Not CorrectedTags Is Nothing Then
                     If CorrectedTags.Count > 0 Then
                         If doGoOn = True Then
-                            AdjustForSoilSuProfiles(SoilAt_XYZ_BASE, Geometry.Layers(TopLayer).SoilIndex, Stg_i, Geometry, CorrectedTags, Y, CountryLookup.Project3D.SuProfiles)
+                            AdjustForSoilSuProfiles(SoilAt_XYZ_BASE, Geometry.Layers(TopLayer).SoilTypeIndex, Stg_i, Geometry, CorrectedTags, Y, CountryLookup.Project3D.SuProfiles)
                         End If
                     End If
                 End If
@@ -375,7 +375,7 @@ Partial Friend Module UnitConversions
             For i = 0 To Geometry.Nlayers()
                 If Y < Geometry.EL(i) Then TopLayer = i
             Next i
-            soilIDAt_XYZ_BASE = Geometry.Layers(TopLayer).SoilIndex
+            soilIDAt_XYZ_BASE = Geometry.Layers(TopLayer).SoilTypeIndex
         End If
     End Function
 

@@ -587,7 +587,7 @@ Partial Module WallDesign
         If FU >= 2 Then
             Iu = UnitConversions.MaterialTable(FU - 1).Dx / UnitConversions.MaterialTable(0).Dx
             Au = UnitConversions.MaterialTable(FU - 1).I / UnitConversions.MaterialTable(0).I
-            Eu = UnitConversions.MaterialTable(FU - 1).A / UnitConversions.MaterialTable(0).A
+            Eu = UnitConversions.MaterialTable(FU - 1).CrossSectionArea / UnitConversions.MaterialTable(0).CrossSectionArea
             Ce = UnitConversions.MaterialTable(FU - 1).E / UnitConversions.MaterialTable(0).E
             Du = UnitConversions.MaterialTable(FU - 1).d / UnitConversions.MaterialTable(0).d
             Mu = UnitConversions.MaterialTable(FU - 1).M / UnitConversions.MaterialTable(0).M

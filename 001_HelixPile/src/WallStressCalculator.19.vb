@@ -290,10 +290,10 @@ Partial Friend Module WallStressCalculator
             dummy_value = d0
         Else
             If nlayers0Pw = 1 Then
-                dummy_value = (nPorewater_EL - XYBottom) * allnv(boring.Layers(1).a).UnitWeightTotal / denom
-                If DENSITYTOP < nPorewater_EL And XYBottom < DENSITYTOP Then dummy_value = dummy_value - (nPorewater_EL - DENSITYTOP) * (allnv(boring.Layers(1).a).UnitWeightTotal - allnv(boring.Layers(1).a).UnitWeightDry) / denom
+                dummy_value = (nPorewater_EL - XYBottom) * allnv(boring.Layers(1).SoilTypeIndex).UnitWeightTotal / denom
+                If DENSITYTOP < nPorewater_EL And XYBottom < DENSITYTOP Then dummy_value = dummy_value - (nPorewater_EL - DENSITYTOP) * (allnv(boring.Layers(1).SoilTypeIndex).UnitWeightTotal - allnv(boring.Layers(1).SoilTypeIndex).UnitWeightDry) / denom
                 If DENSITYTOP < XYBottom Then
-                    dummy_value = dummy_value - (XYBottom - DENSITYTOP) * (allnv(boring.Layers(1).a).UnitWeightTotal - allnv(boring.Layers(1).a).UnitWeightDry) / denom
+                    dummy_value = dummy_value - (XYBottom - DENSITYTOP) * (allnv(boring.Layers(1).SoilTypeIndex).UnitWeightTotal - allnv(boring.Layers(1).SoilTypeIndex).UnitWeightDry) / denom
                 End If
                 dummy_value = dummy_value - pore_water_force
             Else
@@ -309,22 +309,22 @@ Partial Friend Module WallStressCalculator
                 dummy_value = d0
                 If nw > 1 Then
                     For N_w = 1 To nw - 1
-                        dummy_value = dummy_value + (boring.Layers(N_w).EL - boring.Layers(N_w + 1).EL) * allnv(boring.Layers(N_w).a).UnitWeightTotal
+                        dummy_value = dummy_value + (boring.Layers(N_w).EL - boring.Layers(N_w + 1).EL) * allnv(boring.Layers(N_w).SoilTypeIndex).UnitWeightTotal
                     Next N_w
-                    dummy_value = dummy_value + (boring.Layers(nw).EL - XYBottom) * allnv(boring.Layers(nw).a).UnitWeightTotal
+                    dummy_value = dummy_value + (boring.Layers(nw).EL - XYBottom) * allnv(boring.Layers(nw).SoilTypeIndex).UnitWeightTotal
                 Else
-                    dummy_value = dummy_value + (boring.Layers(nw).EL - XYBottom) * allnv(boring.Layers(nw).a).UnitWeightTotal
+                    dummy_value = dummy_value + (boring.Layers(nw).EL - XYBottom) * allnv(boring.Layers(nw).SoilTypeIndex).UnitWeightTotal
                 End If
-                If nPorewater_EL > boring.Layers(1).EL Then dummy_value = dummy_value + (nPorewater_EL - boring.Layers(1).EL) * allnv(boring.Layers(1).a).UnitWeightTotal
+                If nPorewater_EL > boring.Layers(1).EL Then dummy_value = dummy_value + (nPorewater_EL - boring.Layers(1).EL) * allnv(boring.Layers(1).SoilTypeIndex).UnitWeightTotal
                 Yc0 = d0
                 If nPorewater_EL < boring.Layers(1).EL Then
                     If N0pw > 1 Then
                         For N_w = 1 To N0pw - 1
-                            Yc0 = Yc0 + (boring.Layers(N_w).EL - boring.Layers(N_w + 1).EL) * allnv(boring.Layers(N_w).a).UnitWeightTotal
+                            Yc0 = Yc0 + (boring.Layers(N_w).EL - boring.Layers(N_w + 1).EL) * allnv(boring.Layers(N_w).SoilTypeIndex).UnitWeightTotal
                         Next N_w
-                        Yc0 = Yc0 + (boring.Layers(N0pw).EL - nPorewater_EL) * allnv(boring.Layers(N0pw).a).UnitWeightTotal
+                        Yc0 = Yc0 + (boring.Layers(N0pw).EL - nPorewater_EL) * allnv(boring.Layers(N0pw).SoilTypeIndex).UnitWeightTotal
                     Else
-                        Yc0 = Yc0 + (boring.Layers(N0pw).EL - nPorewater_EL) * allnv(boring.Layers(N0pw).a).UnitWeightTotal
+                        Yc0 = Yc0 + (boring.Layers(N0pw).EL - nPorewater_EL) * allnv(boring.Layers(N0pw).SoilTypeIndex).UnitWeightTotal
                     End If
                     dummy_value -= Yc0
                 End If
@@ -338,10 +338,10 @@ Partial Friend Module WallStressCalculator
                             Yn_bot = Math.Min(boring.Layers(n).EL, nPorewater_EL) - Math.Max(DENSITYTOP, XYBottom)
                         End If
                         Yn_bot = Math.Max(Yn_bot, d0)
-                        soil_buoy_wt = soil_buoy_wt + Yn_bot * (allnv(boring.Layers(n).a).UnitWeightTotal - allnv(boring.Layers(n).a).UnitWeightDry)
+                        soil_buoy_wt = soil_buoy_wt + Yn_bot * (allnv(boring.Layers(n).SoilTypeIndex).UnitWeightTotal - allnv(boring.Layers(n).SoilTypeIndex).UnitWeightDry)
                     Next n
                     If nPorewater_EL > boring.Layers(1).EL Then
-                        soil_buoy_wt = soil_buoy_wt + (nPorewater_EL - boring.Layers(1).EL) * (allnv(boring.Layers(1).a).UnitWeightTotal - allnv(boring.Layers(1).a).UnitWeightDry)
+                        soil_buoy_wt = soil_buoy_wt + (nPorewater_EL - boring.Layers(1).EL) * (allnv(boring.Layers(1).SoilTypeIndex).UnitWeightTotal - allnv(boring.Layers(1).SoilTypeIndex).UnitWeightDry)
                     End If
                 End If
                 dummy_value = dummy_value - soil_buoy_wt

@@ -78,7 +78,7 @@ Partial Module WarningChecks
         Try
             For layerIndex As Integer = BinaryResources.GetInt(0) To boring.Nlayers() Step BinaryResources.GetInt(0)
                 Try
-                    Warnings_Soil(soils(boring.Layers(layerIndex).a), sectionWarnings, warnings, useConventional, useSprings, unitSystem, boring.Layers(layerIndex).a)
+                    Warnings_Soil(soils(boring.Layers(layerIndex).SoilTypeIndex), sectionWarnings, warnings, useConventional, useSprings, unitSystem, boring.Layers(layerIndex).SoilTypeIndex)
                 Catch ex As Exception
                 End Try
 

@@ -101,7 +101,7 @@ Partial Module SettlementFitting
                 'Correspondence Dictionary
                 Dim indexCorrMap As New Dictionary(Of Integer, Integer)
                 For i As Integer = 0 To MC.Layers.Count - 1
-                    Dim origIdx As Integer = MC.Layers(i).a
+                    Dim origIdx As Integer = MC.Layers(i).SoilTypeIndex
                     If Not indexCorrMap.ContainsKey(origIdx) Then indexCorrMap(origIdx) = i
                 Next
                 For Each fIdx As Integer In affectedIndices
@@ -115,7 +115,7 @@ Partial Module SettlementFitting
                 For cDepth As Double = iAnalysis.Anchors3(0).Z() - 20 To targetDepthStart Step -targetDepthStep
                     Dim foundLayer As Integer = UnitConversions.LayerAt_XYZ_Simple(optStage, 0, cDepth, MC, iAnalysis)
                     If foundLayer > 0 Then
-                        Dim origIdx As Integer = MC.Layers(foundLayer).a
+                        Dim origIdx As Integer = MC.Layers(foundLayer).SoilTypeIndex
                         If origIdx >= 0 AndAlso origIdx < newPop.Count AndAlso newPop(origIdx).UseInVariation Then
                             layersToUpdate(origIdx) = foundLayer
                         End If

@@ -229,14 +229,14 @@ Public Class geologicalModel3D
             For j As Integer = BinaryResources.GetInt(0) To _boreholes(i).Layers.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
                 Dim IsDifferent As Boolean = CBool(BinaryResources.GetInt(1))
                 For k As Integer = BinaryResources.GetInt(1) To Output.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                    If _boreholes(i).Layers(j).Soil = Output(k).Soilindex Then
+                    If _boreholes(i).Layers(j).SoilTypeIndex = Output(k).Soilindex Then
                         Output(k).AddTopPoint(_boreholes(i).X, _boreholes(i).Y, _boreholes(i).Layers(j).EL)
                         IsDifferent = CBool(BinaryResources.GetInt(0))
                         Exit For
                     End If
                 Next
                 If Not IsDifferent Then
-                    Output.Add(New layerGEO3D(_boreholes(i).Layers(j).Soil))
+                    Output.Add(New layerGEO3D(_boreholes(i).Layers(j).SoilTypeIndex))
                     Output(Output.Count - BinaryResources.GetInt(0)).AddTopPoint(_boreholes(i).X, _boreholes(i).Y, _boreholes(i).Layers(j).EL)
                 End If
 
@@ -825,7 +825,7 @@ Public Class geologicalModel3D
         Dim boolarray(_geoModel.Sleeves.Count - BinaryResources.GetInt(0) + BinaryResources.GetInt(0) - 1) As Boolean
         For i As Integer = BinaryResources.GetInt(1) To _boreholes.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
             For j As Integer = BinaryResources.GetInt(1) To _boreholes(i).Layers.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
-                boolarray(_boreholes(i).Layers(j).Soil) = CBool(BinaryResources.GetInt(0))
+                boolarray(_boreholes(i).Layers(j).SoilTypeIndex) = CBool(BinaryResources.GetInt(0))
             Next
         Next
         Dim coordinates() As List(Of point3d) = New List(Of point3d)(boolarray.GetUpperBound(BinaryResources.GetInt(1)) + BinaryResources.GetInt(0) - 1) {}
@@ -835,7 +835,7 @@ Public Class geologicalModel3D
 
         For i As Integer = BinaryResources.GetInt(0) To _boreholes.Count - BinaryResources.GetInt(0) Step BinaryResources.GetInt(0)
             For j As Integer = BinaryResources.GetInt(0) To _boreholes(i).Layers.Count - BinaryResources.GetInt(3) Step BinaryResources.GetInt(0)
-                Dim id As Integer = _boreholes(i).Layers(j).Soil
+                Dim id As Integer = _boreholes(i).Layers(j).SoilTypeIndex
                 If boolarray(id) Then coordinates(id).Add(New point3d(_boreholes(i).X, _boreholes(i).Y, _boreholes(i).Layers(j + BinaryResources.GetInt(0)).EL, BinaryResources.GetInt(1)))
             Next
         Next
@@ -885,7 +885,7 @@ Public Class geologicalModel3D
 
                 Dim zz1 As Double = BinaryResources.GetDouble(9)
                 Dim zz2 As Double = BinaryResources.GetDouble(8)
-                Dim Circle As New Gr3D_Circle(zz1, zz2, _geoModel.Sleeves(_boreholes(i).Layers(j).Soil).Color)
+                Dim Circle As New Gr3D_Circle(zz1, zz2, _geoModel.Sleeves(_boreholes(i).Layers(j).SoilTypeIndex).Color)
                 Dim ZZ As Double = _ModelZmin
                 If j < _boreholes(i).Layers.Count - BinaryResources.GetInt(0) Then
                     ZZ = _boreholes(i).Layers(j + BinaryResources.GetInt(0)).EL
