@@ -13,12 +13,12 @@ Partial Module AnchorModule
             Select Case strip.SteelStripType
                 Case 0
                     If L < minval Then
-                        fstar = BinaryResources.GetDouble(97) * (strip.Rebar.D / strip.St)
-                        Dim B_STRIP_85 As Double = BinaryResources.GetDouble(85) * (strip.Rebar.D / strip.St)
+                        fstar = BinaryResources.GetDouble(97) * (strip.Rebar.Diameter / strip.St)
+                        Dim B_STRIP_85 As Double = BinaryResources.GetDouble(85) * (strip.Rebar.Diameter / strip.St)
                         Dim pct8 As Double = BinaryResources.GetDouble(8)
                         fstar = GeometryHelpers.Find_VALinBetweenX(L, pct8, fstar, minval, B_STRIP_85)
                     Else
-                        fstar = BinaryResources.GetDouble(85) * (strip.Rebar.D / strip.St)
+                        fstar = BinaryResources.GetDouble(85) * (strip.Rebar.Diameter / strip.St)
                     End If
                 Case 1
                     fstar = BinaryResources.GetDouble(22)
@@ -54,10 +54,10 @@ Partial Module AnchorModule
             Select Case strip.SteelStripType
                 Case 0
                     If L < minval Then
-                        fstar = BinaryResources.GetDouble(97) * (strip.Rebar.D / strip.St)
+                        fstar = BinaryResources.GetDouble(97) * (strip.Rebar.Diameter / strip.St)
                         calc.Add_FractionSimple(TextDecoder.Decode("", 58780), TextDecoder.Decode("", 59407), TextDecoder.Decode("", 60353), TextDecoder.Decode("", 63575), "", "", "", TextDecoder.Decode("", 61831), TextDecoder.Decode("", 63462), "", "", Math.Round(fstar, BinaryResources.GetInt(2)), TextDecoder.Decode("", 63630))
 
-                        Dim B_STRIP_85 As Double = BinaryResources.GetDouble(85) * (strip.Rebar.D / strip.St)
+                        Dim B_STRIP_85 As Double = BinaryResources.GetDouble(85) * (strip.Rebar.Diameter / strip.St)
                         calc.Add_FractionSimple(TextDecoder.Decode("", 58780), TextDecoder.Decode("", 61453), TextDecoder.Decode("", 59198), TextDecoder.Decode("", 63575), "", "", "", TextDecoder.Decode("", 61831), TextDecoder.Decode("", 63462), "", "", Math.Round(B_STRIP_85, BinaryResources.GetInt(2)), TextDecoder.Decode("", 63249))
 
                         Dim pct8 As Double = BinaryResources.GetDouble(8)
@@ -65,7 +65,7 @@ Partial Module AnchorModule
                         calc.Add_OneParameterMergeTwoParameterFraction(TextDecoder.Decode("", 58780), TextDecoder.Decode("", 60286), TextDecoder.Decode("", 58780), TextDecoder.Decode("", 59407), TextDecoder.Decode("", 57530), TextDecoder.Decode("", 62967), "", Math.Round(minval, BinaryResources.GetInt(2)) & AngleSymbol, "", Math.Round(fstar, BinaryResources.GetInt(2)), TextDecoder.Decode("", 57833))
 
                     Else
-                        fstar = BinaryResources.GetDouble(85) * (strip.Rebar.D / strip.St)
+                        fstar = BinaryResources.GetDouble(85) * (strip.Rebar.Diameter / strip.St)
                         calc.Add_FractionSimple(TextDecoder.Decode("", 58780), TextDecoder.Decode("", 60286), TextDecoder.Decode("", 59198), TextDecoder.Decode("", 63575), "", "", "", TextDecoder.Decode("", 61831), TextDecoder.Decode("", 63462), "", "", Math.Round(fstar, BinaryResources.GetInt(2)), TextDecoder.Decode("", 63054))
                     End If
                 Case 1

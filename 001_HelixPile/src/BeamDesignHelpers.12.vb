@@ -25,8 +25,8 @@ Partial Module BeamDesignHelpers
                     End If
                 Case 1
                     E = MatProp.Concrete(d.ConcMatIndex).E
-                    Ixx = d.SL.Ixx
-                    A = d.SL.A
+                    Ixx = d.SL.MomentOfInertiaX
+                    A = d.SL.Area
             End Select
             Select Case dc.UnitSystem
                 Case 1

@@ -22,7 +22,7 @@ Partial Module BeamDesignHelpers
                 Case 0
                     EffWidth = Sections(SectionIndex).BM.D
                 Case BinaryResources.GetInt(0)
-                    EffWidth = Sections(SectionIndex).SL.H
+                    EffWidth = Sections(SectionIndex).SL.Height
 
             End Select
             Return EffWidth * AS_Soil.Span
@@ -274,7 +274,7 @@ Partial Module BeamDesignHelpers
                 Case 0
                     EccD = the_Sections(SectionIndex).BM.D * eccPercent / BinaryResources.GetDouble(88)
                 Case BinaryResources.GetInt(0)
-                    EccD = the_Sections(SectionIndex).SL.H * eccPercent / BinaryResources.GetDouble(88)
+                    EccD = the_Sections(SectionIndex).SL.Height * eccPercent / BinaryResources.GetDouble(88)
 
             End Select
             EccD = Math.Max(EccD, eccMin)

@@ -102,7 +102,7 @@ Partial Module BeamDesignHelpers
                                                      SlabDesign.MaterialCodes(MatCode.ConcCodeIndex), MatCode.ConcCodeIndex, False,
                                                      MatCode.ProjectInfo, Length, False,
                                                      ULT_fs, Ult_items,
-                                                     MatCode.AnalysisSettings.SLB_MinBar.D, MatCode.AnalysisSettings.SLB_MaxBar.D,
+                                                     MatCode.AnalysisSettings.SLB_MinBar.Diameter, MatCode.AnalysisSettings.SLB_MaxBar.Diameter,
                                                      SteelItems.RebarSteel, SteelItems.Concrete,
                                                      ResMsg, MatCode.SizeStandard, True, True, BF_c.SL.N_stirrup_legs,
                                                      -1, BinaryResources.GetDouble(3), False)

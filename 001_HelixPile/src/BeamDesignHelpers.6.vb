@@ -98,8 +98,8 @@ Partial Module BeamDesignHelpers
       Dim W As Double = 0
       Select Case Beam.Type
         Case 1
-          W = Beam.SL.A * Mycivil4.Concrete(Beam.ConcMatIndex).UnitWeight * CurProject.Span ^ 2
-          Beam.SL.W = W
+          W = Beam.SL.Area * Mycivil4.Concrete(Beam.ConcMatIndex).UnitWeight * CurProject.Span ^ 2
+          Beam.SL.Weight = W
         Case 0
           If Beam.Type = 1 Then
             If Beam.Type <> BinaryResources.GetInt(2) Then

@@ -24,8 +24,8 @@ Partial Module BeamDesignHelpers
                         BM_Bf = BeamList(Index).BM.bf
                         BM_D = BeamList(Index).BM.D
                     ElseIf BeamList(Index).Type = 1 Then
-                        BM_Bf = BeamList(Index).SL.Bf
-                        BM_D = BeamList(Index).SL.H
+                        BM_Bf = BeamList(Index).SL.FlangeWidth
+                        BM_D = BeamList(Index).SL.Height
                     End If
                 Case 2
                     BM_Bf = ChannelSectionsB(Index).Breadth

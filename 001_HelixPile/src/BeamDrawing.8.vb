@@ -59,7 +59,7 @@ Partial Module BeamDrawing
 
                     If If(ShearCheckCount > BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) Or If(VerticalIsSingleRowFound, 1, 0) = BinaryResources.GetInt(1) Then
 
-                        RequiredArea = CStr(Math.Round(Walls_Input(Data_Input.WallProperty(i)).Diaphragm(BinaryResources.GetInt(1)).Sv, BinaryResources.GetInt(2)))
+                        RequiredArea = CStr(Math.Round(Walls_Input(Data_Input.WallProperty(i)).Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical, BinaryResources.GetInt(2)))
 
                         AvailableBarsForVerticalSpacing = CStr(Math.Round(Data_Input.Capacities(i), BinaryResources.GetInt(2)))
 

@@ -445,7 +445,7 @@ Partial Module BoreholeImport
             End If
             If bbb Then
                 Dim tts As New CircularConcreteSection("here" & CountryLookup.NonHelicalSections.Count)
-                tts.WizardInput(290, 21, CountryLookup.Rebars(2).Ast, 19, CountryLookup.Rebars(2).Name, 0, 0)
+                tts.WizardInput(290, 21, CountryLookup.Rebars(2).SteelArea, 19, CountryLookup.Rebars(2).Name, 0, 0)
                 tts.ParametrizationConcreteSection()
                 tts.Name = GeometryHelpers.ConfigTextTwo & "_DEFAULT"
                 ee.NonHelicalSections.Add(tts)

@@ -185,8 +185,8 @@ Partial Module BoreholeImport
                                 Case 4, 8
                                     With ImportedPLsection
                                         .Name = GeometryHelpers.ConfigTextTwo & Math.Round(.Height * BinaryResources.GetDouble(85), 1)
-                                        .RStop(0).N = BinaryResources.GetDouble(93)
-                                        .RStop(0).C = BinaryResources.GetDouble(85)
+                                        .RStop(0).Position2 = BinaryResources.GetDouble(93)
+                                        .RStop(0).CentreCoord = BinaryResources.GetDouble(85)
                                         .RStop(0).Bar = CountryLookup.Rebars(BinaryResources.GetInt(19))
                                         .Type = PileType
 
@@ -214,8 +214,8 @@ Partial Module BoreholeImport
                                 Case 7
                                     With ImportedPLsection
                                         .Name = GeometryHelpers.ConfigTextTwo & Math.Round(.Height * BinaryResources.GetDouble(85), 1)
-                                        .RStop(0).N = BinaryResources.GetDouble(93)
-                                        .RStop(0).C = BinaryResources.GetDouble(85)
+                                        .RStop(0).Position2 = BinaryResources.GetDouble(93)
+                                        .RStop(0).CentreCoord = BinaryResources.GetDouble(85)
                                         .RStop(0).Bar = CountryLookup.Rebars(BinaryResources.GetInt(19))
                                         .Type = PileType
                                     End With
@@ -225,11 +225,11 @@ Partial Module BoreholeImport
                                     ImportedPLsection.WebThickness = Sec.Weight * BinaryResources.GetDouble(88)
 
                                     ImportedPLsection.Name = "Pcl_" & Math.Round(ImportedPLsection.Height * BinaryResources.GetDouble(85), 1) & "x" & Math.Round(ImportedPLsection.FlangeWidth * BinaryResources.GetDouble(85), 1)
-                                    ImportedPLsection.RStop(0).N = BinaryResources.GetDouble(15)
-                                    ImportedPLsection.RStop(0).C = BinaryResources.GetDouble(85)
+                                    ImportedPLsection.RStop(0).Position2 = BinaryResources.GetDouble(15)
+                                    ImportedPLsection.RStop(0).CentreCoord = BinaryResources.GetDouble(85)
                                     ImportedPLsection.RStop(0).Bar = CountryLookup.Rebars(BinaryResources.GetInt(19))
-                                    ImportedPLsection.RSbot(0).N = BinaryResources.GetDouble(15)
-                                    ImportedPLsection.RSbot(0).C = BinaryResources.GetDouble(85)
+                                    ImportedPLsection.RSbot(0).Position2 = BinaryResources.GetDouble(15)
+                                    ImportedPLsection.RSbot(0).CentreCoord = BinaryResources.GetDouble(85)
                                     ImportedPLsection.RSbot(0).Bar = CountryLookup.Rebars(BinaryResources.GetInt(19))
 
                                     ImportedPLsection.Type = 0

@@ -428,24 +428,24 @@ Friend Class ConcreteOctaSec
         Me.SectionConcreteSection.Type = ConcSecType.Octagon
         Me.SectionConcreteSection.ConcMatIndex = Me.ConcreteId
         Me.SectionConcreteSection.RebarMatIndex = Me.SteelRebarId
-        Me.SectionConcreteSection.H = Me.D
-        Me.SectionConcreteSection.RStop(0).C = Me.hc
+        Me.SectionConcreteSection.Height = Me.D
+        Me.SectionConcreteSection.RStop(0).CentreCoord = Me.hc
         ReDim Me.SectionConcreteSection.RStop(0)
         Me.SectionConcreteSection.RStop(0) = New ReinforcementSet
         ' Bar diameter comes from area as d = √(4A/π); for A = 3.14, d ≈ 2.0.
-        Me.SectionConcreteSection.RStop(0).R.D = Math.Sqrt(4 * Me.Along / Math.PI)
-        Me.SectionConcreteSection.RStop(0).R.Name = Me.nameLong
-        Me.SectionConcreteSection.RStop(0).R.Ast = Me.Along
-        Me.SectionConcreteSection.RStop(0).N = Me.Nlong
-        Me.SectionConcreteSection.RStop(0).C = Me.hc
+        Me.SectionConcreteSection.RStop(0).Bar.D = Math.Sqrt(4 * Me.Along / Math.PI)
+        Me.SectionConcreteSection.RStop(0).Bar.Name = Me.nameLong
+        Me.SectionConcreteSection.RStop(0).Bar.Ast = Me.Along
+        Me.SectionConcreteSection.RStop(0).Position2 = Me.Nlong
+        Me.SectionConcreteSection.RStop(0).CentreCoord = Me.hc
 
         ' Top and bottom sets get the same Nlong bars and cover, so the section is symmetric about
         ' its bending axis.
-        Me.SectionConcreteSection.RSbot(0).R.D = Math.Sqrt(4 * Me.Along / Math.PI)
-        Me.SectionConcreteSection.RSbot(0).R.Name = Me.nameLong
-        Me.SectionConcreteSection.RSbot(0).R.Ast = Me.Along
-        Me.SectionConcreteSection.RSbot(0).N = Me.Nlong
-        Me.SectionConcreteSection.RSbot(0).C = Me.hc
+        Me.SectionConcreteSection.RSbot(0).Bar.D = Math.Sqrt(4 * Me.Along / Math.PI)
+        Me.SectionConcreteSection.RSbot(0).Bar.Name = Me.nameLong
+        Me.SectionConcreteSection.RSbot(0).Bar.Ast = Me.Along
+        Me.SectionConcreteSection.RSbot(0).Position2 = Me.Nlong
+        Me.SectionConcreteSection.RSbot(0).CentreCoord = Me.hc
 
         Me.SectionConcreteSection.RSbot(0).Cclear = Me.hcClear
         Me.SectionConcreteSection.RStop(0).Cclear = Me.hcClear
@@ -482,11 +482,11 @@ Friend Class ConcreteOctaSec
     ''' </summary>
     Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As ConcreteSection)
         Me.Name = concretesection.Name
-        Me.D = concretesection.H
-        Me.hc = concretesection.RStop(0).C
-        Me.Along = concretesection.RStop(0).R.Ast
-        Me.Nlong = concretesection.RStop(0).N
-        Me.nameLong = concretesection.RStop(0).R.Name
+        Me.D = concretesection.Height
+        Me.hc = concretesection.RStop(0).CentreCoord
+        Me.Along = concretesection.RStop(0).Bar.Ast
+        Me.Nlong = concretesection.RStop(0).Position2
+        Me.nameLong = concretesection.RStop(0).Bar.Name
         Me.Atrans = concretesection.Rv.Ast
         Me.nameTrans = concretesection.Rv.Name
         Me.ConcreteId = concretesection.ConcMatIndex

@@ -223,7 +223,7 @@ Partial Module CalculationModule
                                     If ChangeTop Then
                                         For Each di In CurrWall.Diaphragm
                                             For k1 = 0 To di.RStop.GetUpperBound(0)
-                                                di.RStop(k1).R = NewBarDia
+                                                di.RStop(k1).Bar = NewBarDia
                                             Next
                                         Next
                                     End If
@@ -231,7 +231,7 @@ Partial Module CalculationModule
                                     If ChangeBottom Then
                                         For Each di In CurrWall.Diaphragm
                                             For k1 = 0 To di.RSbot.GetUpperBound(0)
-                                                di.RSbot(k1).R = NewBarDia
+                                                di.RSbot(k1).Bar = NewBarDia
                                             Next
                                         Next
                                     End If
@@ -245,7 +245,7 @@ Partial Module CalculationModule
                                     If ChangeTop Then
                                         For Each di In CurrWall.Diaphragm
                                             For k1 = 0 To di.RStop.GetUpperBound(0)
-                                                di.RStop(k1).N = NewBarAmount
+                                                di.RStop(k1).Position2 = NewBarAmount
                                             Next
                                         Next
                                     End If
@@ -253,7 +253,7 @@ Partial Module CalculationModule
                                     If ChangeBottom Then
                                         For Each di In CurrWall.Diaphragm
                                             For k1 = 0 To di.RSbot.GetUpperBound(0)
-                                                di.RSbot(k1).N = NewBarAmount
+                                                di.RSbot(k1).Position2 = NewBarAmount
                                             Next
                                         Next
                                     End If

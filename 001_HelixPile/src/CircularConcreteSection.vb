@@ -330,23 +330,23 @@ Friend Class CircularConcreteSection
         SectionConcreteSection.Height = Diameter
         ReDim SectionConcreteSection.RStop(0)
         SectionConcreteSection.RStop(0) = New SectionModule.RebarGroup
-        SectionConcreteSection.RStop(0).Bar.D = Sqrt(4 * Along / PI)
+        SectionConcreteSection.RStop(0).Bar.Diameter = Sqrt(4 * Along / PI)
         SectionConcreteSection.RStop(0).Bar.Name = nameLong
-        SectionConcreteSection.RStop(0).Bar.Ast = Along
+        SectionConcreteSection.RStop(0).Bar.SteelArea = Along
         SectionConcreteSection.RStop(0).Position2 = Nlong
         SectionConcreteSection.RStop(0).CentreCoord = Height
         SectionConcreteSection.RStop(0).Cclear = hcClear
         SectionConcreteSection.ClearanceType = ClearanceType
-        SectionConcreteSection.RSbot(0).Bar.D = Sqrt(4 * Along / PI)
+        SectionConcreteSection.RSbot(0).Bar.Diameter = Sqrt(4 * Along / PI)
         SectionConcreteSection.RSbot(0).Bar.Name = nameLong
-        SectionConcreteSection.RSbot(0).Bar.Ast = Along
+        SectionConcreteSection.RSbot(0).Bar.SteelArea = Along
         SectionConcreteSection.RSbot(0).Position2 = Nlong
         SectionConcreteSection.RSbot(0).CentreCoord = Height
         SectionConcreteSection.RSbot(0).Cclear = hcClear
 
-        SectionConcreteSection.ShearRebar.Ast = Atrans
+        SectionConcreteSection.ShearRebar.SteelArea = Atrans
         SectionConcreteSection.ShearRebar.Name = nameTrans
-        SectionConcreteSection.ShearRebar.D = Sqrt(4 * Atrans / PI)
+        SectionConcreteSection.ShearRebar.Diameter = Sqrt(4 * Atrans / PI)
 
         SectionConcreteSection.ShearSpacingVertical = ShearSpace
         SectionConcreteSection.ShearSpacingHorizontal = ShearSpaceSecondary
@@ -372,10 +372,10 @@ Friend Class CircularConcreteSection
         Name = section.Name
         Diameter = section.Height
         Height = section.RStop(0).CentreCoord
-        Along = section.RStop(0).Bar.Ast
+        Along = section.RStop(0).Bar.SteelArea
         Nlong = section.RStop(0).Position2
         nameLong = section.RStop(0).Bar.Name
-        Atrans = section.ShearRebar.Ast
+        Atrans = section.ShearRebar.SteelArea
         nameTrans = section.ShearRebar.Name
         ConcreteId = section.ConcMatIndex
         SteelRebarId = section.RebarMatIndex
@@ -421,9 +421,9 @@ Friend Class CircularConcreteSection
             myReinforcementLayer.X1 = 0
             myReinforcementLayer.Y1 = 0
             myReinforcementLayer.nBars = 1
-            myReinforcementLayer.Bar.D = Sqrt(4 * barArea / PI)
+            myReinforcementLayer.Bar.Diameter = Sqrt(4 * barArea / PI)
             myReinforcementLayer.Bar.Name = barName
-            myReinforcementLayer.Bar.Ast = barArea
+            myReinforcementLayer.Bar.SteelArea = barArea
             UserRebars.Add(myReinforcementLayer)
 
         Else

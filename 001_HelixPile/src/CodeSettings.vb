@@ -43,7 +43,7 @@ Module CodeSettings
 
             Select Case Rc.Type
                 Case BinaryResources.GetInt(15), BinaryResources.GetInt(18) To BinaryResources.GetInt(18) + BinaryResources.GetInt(0)
-                    ai = BinaryResources.GetDouble(17) * (Rc.Height - BinaryResources.GetDouble(11) * Rc.RStop(1).C - R.Diameter)
+                    ai = BinaryResources.GetDouble(17) * (Rc.Height - BinaryResources.GetDouble(11) * Rc.RStop(1).CentreCoord - R.Diameter)
                     Fy.Add_SimpleEqual(TextDecoder.Decode("", 58466), TextDecoder.Decode("", 60899), TextDecoder.Decode("", 58035) & CStr(Math.Round(ai, OPT.Alignment)), OPT.Finish)
                     meet_8_5_20_2_8_5_20_3 = BinaryResources.GetInt(0) <> 0
 
@@ -114,7 +114,7 @@ Module CodeSettings
             Dim ffv As Double
             Select Case Rc.Type
                 Case BinaryResources.GetInt(15), BinaryResources.GetInt(18) To BinaryResources.GetInt(18) + BinaryResources.GetInt(0)
-                    ai = BinaryResources.GetDouble(17) * (Rc.Height - BinaryResources.GetDouble(11) * Rc.RStop(BinaryResources.GetInt(1)).C - R.Diameter)
+                    ai = BinaryResources.GetDouble(17) * (Rc.Height - BinaryResources.GetDouble(11) * Rc.RStop(BinaryResources.GetInt(1)).CentreCoord - R.Diameter)
                 Case Else
 
 
@@ -186,11 +186,11 @@ Module CodeSettings
                 Case Else
 
                     If Is_Service = False Then
-                        res = Rc.WebThickness * (Rc.Height - Rc.RStop(BinaryResources.GetInt(1)).C)
+                        res = Rc.WebThickness * (Rc.Height - Rc.RStop(BinaryResources.GetInt(1)).CentreCoord)
                         Fy.Add_ThreeParameterMerge(TextDecoder.Decode("", 62035), TextDecoder.Decode("", 58990), TextDecoder.Decode("", 58225), "", "", "", TextDecoder.Decode("", 58667), TextDecoder.Decode("", 61039), "", "", TextDecoder.Decode("", 59363), TextDecoder.Decode("", 60303), "", "", "(", CStr(Math.Round(res, OPT.Precision)), OPT.Texture)
 
                     Else
-                        res = Rc.Height * (Rc.WebThickness - BinaryResources.GetDouble(11) * Rc.RStop(BinaryResources.GetInt(1)).C)
+                        res = Rc.Height * (Rc.WebThickness - BinaryResources.GetDouble(11) * Rc.RStop(BinaryResources.GetInt(1)).CentreCoord)
 
                         Fy.Add_ThreeParameterMerge(TextDecoder.Decode("", 62035), TextDecoder.Decode("", 58990), TextDecoder.Decode("", 61039), "", "", "", TextDecoder.Decode("", 58667), TextDecoder.Decode("", 58225), "", "", TextDecoder.Decode("", 59363), TextDecoder.Decode("", 60303), "", "", "(", CStr(Math.Round(res, OPT.Precision)), OPT.Texture)
 
@@ -427,7 +427,7 @@ Module CodeSettings
 
                     If Rc.IsSpiral Then
                         r2 = BinaryResources.GetDouble(92)
-                        Dim s As Double = Rc.RStop(1).R
+                        Dim s As Double = Rc.RStop(1).Bar
 
                     End If
 

@@ -60,9 +60,9 @@ Partial Friend Module CalculationModule
                         gen.Slots(index).Nstrands = BinaryResources.GetDouble(9)
                         gen.Slots(index).Type = BinaryResources.GetInt(0)
                         gen.Slots(index).Name = CountryLookup.Rebars(BinaryResources.GetInt(17)).Name
-                        gen.Slots(index).Afree = CountryLookup.Rebars(BinaryResources.GetInt(17)).Ast
+                        gen.Slots(index).Afree = CountryLookup.Rebars(BinaryResources.GetInt(17)).SteelArea
                         gen.Slots(index).BarName = CountryLookup.Rebars(BinaryResources.GetInt(17)).Name
-                        gen.Slots(index).Dstrand = CountryLookup.Rebars(BinaryResources.GetInt(17)).D
+                        gen.Slots(index).Dstrand = CountryLookup.Rebars(BinaryResources.GetInt(17)).Diameter
                         gen.Slots(index).Dinternal = BinaryResources.GetDouble(8)
                         Dim steelcodeindex As Integer = gen.DesignSections(BinaryResources.GetInt(1)).SteelCodeIndex
                         If tieback IsNot Nothing Then
@@ -212,7 +212,7 @@ Partial Friend Module CalculationModule
                         SENew.ConnectionTypeEnd = -1
                         SENew.ConnectEndItemTag = ""
                         SENew.Angle = GeometryHelpers.FindAnglefromX(SENew.EndX(), SENew.EndZ(), SENew.StartX(), SENew.StartZ()) * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10) - BinaryResources.GetDouble(90)
-                        SENew.Spacing = System.Math.Round(gen.Slabs(BinaryResources.GetInt(1)).Bf * gen.GeneralInfo.x, BinaryResources.GetInt(2))
+                        SENew.Spacing = System.Math.Round(gen.Slabs(BinaryResources.GetInt(1)).FlangeWidth * gen.GeneralInfo.x, BinaryResources.GetInt(2))
                         SENew.SetSupport()
                         SENew.Tag = gp.CalculationOptions.ReturnSetNextSupportElementTag()
                         SEList.Add(SENew)
@@ -234,7 +234,7 @@ Partial Friend Module CalculationModule
                                 SENew.ConnectionTypeEnd = BinaryResources.GetInt(33)
                                 SENew.ConnectEndItemTag = selectiontagarray(BinaryResources.GetInt(0))
                                 SENew.Angle = GeometryHelpers.FindAnglefromX(SENew.EndX(), SENew.EndZ(), SENew.StartX(), SENew.StartZ()) * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10) - BinaryResources.GetDouble(90)
-                                SENew.Spacing = System.Math.Round(gen.Slabs(BinaryResources.GetInt(1)).Bf * gen.GeneralInfo.x, BinaryResources.GetInt(2))
+                                SENew.Spacing = System.Math.Round(gen.Slabs(BinaryResources.GetInt(1)).FlangeWidth * gen.GeneralInfo.x, BinaryResources.GetInt(2))
                                 SENew.SetSupport()
                                 SENew.Tag = gp.CalculationOptions.ReturnSetNextSupportElementTag()
                                 SEList.Add(SENew)
@@ -253,7 +253,7 @@ Partial Friend Module CalculationModule
                             SENew.ConnectionTypeEnd = BinaryResources.GetInt(34)
                             SENew.ConnectEndItemTag = selectiontagarray(BinaryResources.GetInt(0))
                             SENew.Angle = GeometryHelpers.FindAnglefromX(SENew.EndX(), SENew.EndZ(), SENew.StartX(), SENew.StartZ()) * BinaryResources.GetDouble(90) / BinaryResources.GetDouble(10) - BinaryResources.GetDouble(90)
-                            SENew.Spacing = System.Math.Round(gen.Slabs(BinaryResources.GetInt(1)).Bf * gen.GeneralInfo.x, BinaryResources.GetInt(2))
+                            SENew.Spacing = System.Math.Round(gen.Slabs(BinaryResources.GetInt(1)).FlangeWidth * gen.GeneralInfo.x, BinaryResources.GetInt(2))
                             SENew.SetSupport()
                             SENew.Tag = gp.CalculationOptions.ReturnSetNextSupportElementTag()
                             SEList.Add(SENew)

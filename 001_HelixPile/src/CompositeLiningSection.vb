@@ -627,7 +627,7 @@ Friend Class CompositeLiningSection
 
         If ReinforcementSets.Count > 0 And UseFiberReinforcement = False Then
             For i = 0 To Me.ReinforcementSets.Count - 1
-                Dim dia = ReinforcementSets(i).Bar.D
+                Dim dia = ReinforcementSets(i).Bar.Diameter
                 Dim spacing = ReinforcementSets(i).Space
                 Dim y As Double
                 y = -Styp / BinaryResources.GetDouble(11) + BinaryResources.GetDouble(22) * spacing

@@ -314,25 +314,25 @@ Friend Class ConcreteCirHoSec
         SectionConcreteSection.Type = ConcreteSectionType.CirCularHollow
         SectionConcreteSection.ConcMatIndex = ConcreteId
         SectionConcreteSection.RebarMatIndex = SteelRebarId
-        SectionConcreteSection.H = D
+        SectionConcreteSection.Height = D
         SectionConcreteSection.Dinside = D0
-        SectionConcreteSection.RStop(0).C = hc
+        SectionConcreteSection.RStop(0).CentreCoord = hc
         ReDim SectionConcreteSection.RStop(0)
         SectionConcreteSection.RStop(0) = New ReinforcementSet
-        SectionConcreteSection.RStop(0).R.D = Math.Sqrt(4 * Along / Math.PI)
-        SectionConcreteSection.RStop(0).R.Name = nameLong
-        SectionConcreteSection.RStop(0).R.Ast = Along
-        SectionConcreteSection.RStop(0).N = Nlong
-        SectionConcreteSection.RStop(0).C = hc
+        SectionConcreteSection.RStop(0).Bar.D = Math.Sqrt(4 * Along / Math.PI)
+        SectionConcreteSection.RStop(0).Bar.Name = nameLong
+        SectionConcreteSection.RStop(0).Bar.Ast = Along
+        SectionConcreteSection.RStop(0).Position2 = Nlong
+        SectionConcreteSection.RStop(0).CentreCoord = hc
         SectionConcreteSection.RStop(0).Cclear = hcClear
         SectionConcreteSection.ClearanceType = ClearanceType
 
         ' The bottom set repeats the top set, so the ring carries the same bars on both faces.
-        SectionConcreteSection.RSbot(0).R.D = Math.Sqrt(4 * Along / Math.PI)
-        SectionConcreteSection.RSbot(0).R.Name = nameLong
-        SectionConcreteSection.RSbot(0).R.Ast = Along
-        SectionConcreteSection.RSbot(0).N = Nlong
-        SectionConcreteSection.RSbot(0).C = hc
+        SectionConcreteSection.RSbot(0).Bar.D = Math.Sqrt(4 * Along / Math.PI)
+        SectionConcreteSection.RSbot(0).Bar.Name = nameLong
+        SectionConcreteSection.RSbot(0).Bar.Ast = Along
+        SectionConcreteSection.RSbot(0).Position2 = Nlong
+        SectionConcreteSection.RSbot(0).CentreCoord = hc
 
         SectionConcreteSection.Rv.Ast = Atrans
         SectionConcreteSection.Rv.Name = nameTrans
@@ -364,12 +364,12 @@ Friend Class ConcreteCirHoSec
     ''' </summary>
     Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As ConcreteSection)
         Name = concretesection.Name
-        D = concretesection.H
+        D = concretesection.Height
         D0 = concretesection.Dinside
-        hc = concretesection.RStop(0).C
-        Along = concretesection.RStop(0).R.Ast
-        Nlong = concretesection.RStop(0).N
-        nameLong = concretesection.RStop(0).R.Name
+        hc = concretesection.RStop(0).CentreCoord
+        Along = concretesection.RStop(0).Bar.Ast
+        Nlong = concretesection.RStop(0).Position2
+        nameLong = concretesection.RStop(0).Bar.Name
         Atrans = concretesection.Rv.Ast
         nameTrans = concretesection.Rv.Name
         ConcreteId = concretesection.ConcMatIndex

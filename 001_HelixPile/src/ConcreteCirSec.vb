@@ -528,37 +528,37 @@ Friend Class ConcreteCirSec
         SectionConcreteSection.ConcMatIndex = ConcreteId
         SectionConcreteSection.RebarMatIndex = SteelRebarId
 
-        SectionConcreteSection.H = D
+        SectionConcreteSection.Height = D
 
         ' RStop is resized to one set here. RSbot(0) is not allocated here and must already exist
         ' in the new ConcreteSection.
         ReDim SectionConcreteSection.RStop(0)
         SectionConcreteSection.RStop(0) = New ReinforcementSet
-        SectionConcreteSection.RStop(0).R.D = Math.Sqrt((4 * Along) / Math.PI)
-        SectionConcreteSection.RStop(0).R.Name = nameLong
-        SectionConcreteSection.RStop(0).R.Ast = Along
-        SectionConcreteSection.RStop(0).N = Nlong
-        SectionConcreteSection.RStop(0).C = hc
+        SectionConcreteSection.RStop(0).Bar.D = Math.Sqrt((4 * Along) / Math.PI)
+        SectionConcreteSection.RStop(0).Bar.Name = nameLong
+        SectionConcreteSection.RStop(0).Bar.Ast = Along
+        SectionConcreteSection.RStop(0).Position2 = Nlong
+        SectionConcreteSection.RStop(0).CentreCoord = hc
 
         SectionConcreteSection.RStop(0).Cclear = hcClear
 
         SectionConcreteSection.ClearanceType = ClearanceType
 
         ' The bar ring is given to the bottom set with the same values as the top set.
-        SectionConcreteSection.RSbot(0).R.D = Math.Sqrt((4 * Along) / Math.PI)
-        SectionConcreteSection.RSbot(0).R.Name = nameLong
-        SectionConcreteSection.RSbot(0).R.Ast = Along
-        SectionConcreteSection.RSbot(0).N = Nlong
-        SectionConcreteSection.RSbot(0).C = hc
+        SectionConcreteSection.RSbot(0).Bar.D = Math.Sqrt((4 * Along) / Math.PI)
+        SectionConcreteSection.RSbot(0).Bar.Name = nameLong
+        SectionConcreteSection.RSbot(0).Bar.Ast = Along
+        SectionConcreteSection.RSbot(0).Position2 = Nlong
+        SectionConcreteSection.RSbot(0).CentreCoord = hc
         SectionConcreteSection.RSbot(0).Cclear = hcClear
 
         SectionConcreteSection.Rv.Ast = Atrans
         SectionConcreteSection.Rv.Name = nameTrans
         ' Tie diameter from tie area, √(4·Atrans/π).
         SectionConcreteSection.Rv.D = Math.Sqrt((4 * Atrans) / Math.PI)
-        SectionConcreteSection.Sv = ShearSpace
+        SectionConcreteSection.ShearSpacingVertical = ShearSpace
 
-        SectionConcreteSection.Sh = sh
+        SectionConcreteSection.ShearSpacingHorizontal = sh
 
         SectionConcreteSection.UseUserRebars = hasUserDefinedReinforcement
         If hasUserDefinedReinforcement Then
@@ -588,21 +588,21 @@ Friend Class ConcreteCirSec
     Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As ConcreteSection)
 
         Name = concretesection.Name
-        D = concretesection.H
-        hc = concretesection.RStop(0).C
+        D = concretesection.Height
+        hc = concretesection.RStop(0).CentreCoord
 
-        Along = concretesection.RStop(0).R.Ast
-        Nlong = concretesection.RStop(0).N
+        Along = concretesection.RStop(0).Bar.Ast
+        Nlong = concretesection.RStop(0).Position2
 
-        nameLong = concretesection.RStop(0).R.Name
+        nameLong = concretesection.RStop(0).Bar.Name
 
         Atrans = concretesection.Rv.Ast
         nameTrans = concretesection.Rv.Name
         ConcreteId = concretesection.ConcMatIndex
         SteelRebarId = concretesection.RebarMatIndex
 
-        ShearSpace = concretesection.Sv
-        sh = concretesection.Sh
+        ShearSpace = concretesection.ShearSpacingVertical
+        sh = concretesection.ShearSpacingHorizontal
 
         hcClear = concretesection.RStop(0).Cclear
         ClearanceType = concretesection.ClearanceType
@@ -758,11 +758,11 @@ Friend Class ConcreteCirSec
         SectionConcreteSection.SetFcFy(Concrete, RebarSteel)
         ' Re-syncs diameter and cover from the fields before handing out the section. Under
         ' UnitSystem 6 the diameter is rounded to 6 decimals.
-        SectionConcreteSection.H = D
+        SectionConcreteSection.Height = D
 
-        SectionConcreteSection.RStop(0).C = hc
+        SectionConcreteSection.RStop(0).CentreCoord = hc
         If Project3D.GeneralInfo.UnitSystem = 6 Then
-            SectionConcreteSection.H = Math.Round(SectionConcreteSection.H, 6)
+            SectionConcreteSection.Height = Math.Round(SectionConcreteSection.Height, 6)
         End If
 
         Return SectionConcreteSection

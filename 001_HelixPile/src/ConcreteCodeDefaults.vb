@@ -1138,8 +1138,8 @@ Module ConcreteCodeDefaults
 
         Public Function ReturnMaxSpacing(ByRef codeIndex As Integer, ByRef section As SectionModule.ConcreteSection, ByRef isSlab As Boolean, ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef perHeight As Boolean, ByRef code As ConcreteCode) As Object
             Dim spacing, limit, rhoMin, totalDepth As Double
-            Dim effDepth As Double = section.Height - section.RSbot(BinaryResources.GetInt(1)).C
-            effDepth = Math.Min(effDepth, section.Height - section.RStop(BinaryResources.GetInt(1)).C)
+            Dim effDepth As Double = section.Height - section.RSbot(BinaryResources.GetInt(1)).CentreCoord
+            effDepth = Math.Min(effDepth, section.Height - section.RStop(BinaryResources.GetInt(1)).CentreCoord)
             totalDepth = section.Height
             If code.IsACI() Then
                 spacing = effDepth / BinaryResources.GetDouble(11)
@@ -1154,9 +1154,9 @@ Module ConcreteCodeDefaults
                     Try
                         rhoMin = BinaryResources.GetDouble(828) * Math.Sqrt(fcMpa) / section.SteelYieldStrength
                         If Not perHeight Then
-                            limit = section.ShearRebar.Ast * section.FlangeWidth / section.ShearSpacingHorizontal / (rhoMin * section.FlangeWidth)
+                            limit = section.ShearRebar.SteelArea * section.FlangeWidth / section.ShearSpacingHorizontal / (rhoMin * section.FlangeWidth)
                         Else
-                            limit = BinaryResources.GetDouble(11) * section.ShearRebar.Ast / (rhoMin * section.Height)
+                            limit = BinaryResources.GetDouble(11) * section.ShearRebar.SteelArea / (rhoMin * section.Height)
                         End If
                     Catch ex As Exception
                         limit = BinaryResources.GetDouble(8)
@@ -1167,10 +1167,10 @@ Module ConcreteCodeDefaults
                         spacing = Math.Min(spacing, limit)
                         limit = BinaryResources.GetDouble(901) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Dx / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).Dx
                         spacing = Math.Min(spacing, limit)
-                        limit = BinaryResources.GetDouble(93) * Math.Min(section.RStop(BinaryResources.GetInt(1)).R.D, section.RSbot(BinaryResources.GetInt(1)).R.D)
+                        limit = BinaryResources.GetDouble(93) * Math.Min(section.RStop(BinaryResources.GetInt(1)).Bar.D, section.RSbot(BinaryResources.GetInt(1)).Bar.D)
                         spacing = Math.Min(spacing, limit)
                         barLimit = BinaryResources.GetDouble(111) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Dx / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).Dx
-                        barLimit = Math.Max(barLimit, section.ShearRebar.D)
+                        barLimit = Math.Max(barLimit, section.ShearRebar.Diameter)
                         limit = BinaryResources.GetDouble(306) * barLimit
                         spacing = Math.Min(spacing, limit)
                     End If
@@ -1183,10 +1183,10 @@ Module ConcreteCodeDefaults
                         spacing = Math.Min(spacing, limit)
                         limit = BinaryResources.GetDouble(494) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Dx / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).Dx
                         spacing = Math.Min(spacing, limit)
-                        limit = BinaryResources.GetDouble(93) * Math.Min(section.RStop(BinaryResources.GetInt(1)).R.D, section.RSbot(BinaryResources.GetInt(1)).R.D)
+                        limit = BinaryResources.GetDouble(93) * Math.Min(section.RStop(BinaryResources.GetInt(1)).Bar.D, section.RSbot(BinaryResources.GetInt(1)).Bar.D)
                         spacing = Math.Min(spacing, limit)
                         barLimit = BinaryResources.GetDouble(111) * UnitConversions.MaterialTable(BinaryResources.GetInt(0)).Dx / UnitConversions.MaterialTable(project.UnitSystem - BinaryResources.GetInt(0)).Dx
-                        barLimit = Math.Max(barLimit, section.ShearRebar.D)
+                        barLimit = Math.Max(barLimit, section.ShearRebar.Diameter)
                         limit = BinaryResources.GetDouble(306) * barLimit
                         spacing = Math.Min(spacing, limit)
                     End If
@@ -1200,8 +1200,8 @@ Module ConcreteCodeDefaults
                     ElseIf section.Type = 0 Then
                         webWidth = section.FlangeWidth
                     End If
-                    limit = section.ShearRebar.Ast * fyMpa / (BinaryResources.GetDouble(434) * Math.Sqrt(fcMpa) * webWidth)
-                    Dim limitFy As Double = section.ShearRebar.Ast * fyMpa / (BinaryResources.GetDouble(103) * webWidth)
+                    limit = section.ShearRebar.SteelArea * fyMpa / (BinaryResources.GetDouble(434) * Math.Sqrt(fcMpa) * webWidth)
+                    Dim limitFy As Double = section.ShearRebar.SteelArea * fyMpa / (BinaryResources.GetDouble(103) * webWidth)
                     spacing = Math.Min(limit, spacing)
                     spacing = Math.Min(limitFy, spacing)
                 ElseIf code.IsIS456() Then
@@ -1213,7 +1213,7 @@ Module ConcreteCodeDefaults
 
         Public Sub ExamineSlabShearSpacing(ByRef section As SectionModule.ConcreteSection, ByRef project As ProjectInfoHelper.ProjectInfo2, ByRef isSlab As Boolean, ByRef useSectionDepth As Boolean, ByRef result As SlabDesign.ConcreteCheckResults, ByRef code As ConcreteCode)
             Dim maxSpacing As Double
-            Dim minSpacing As Double = section.ShearRebar.D * BinaryResources.GetDouble(15)
+            Dim minSpacing As Double = section.ShearRebar.Diameter * BinaryResources.GetDouble(15)
             Dim perHeight As Boolean = BinaryResources.GetInt(0) <> 0
             If useSectionDepth Then
                 perHeight = BinaryResources.GetInt(1) <> 0
@@ -1227,7 +1227,7 @@ Module ConcreteCodeDefaults
                 result.IsBraced = BinaryResources.GetInt(1) <> 0
             End If
             result.Utilization = CDbl(ExamineMinShearRsize(Index, section, isSlab, project))
-            If section.ShearRebar.D >= result.Utilization Then
+            If section.ShearRebar.Diameter >= result.Utilization Then
                 result.IsSlender = BinaryResources.GetInt(0) <> 0
                 Return
             End If
@@ -1296,13 +1296,13 @@ Module ConcreteCodeDefaults
                 sectionWidth = section.FlangeWidth
                 totalHeight = section.Height
                 If isTop Then
-                    cover = section.RStop(BinaryResources.GetInt(1)).C
-                    barArea = section.RStop(BinaryResources.GetInt(1)).Ast
-                    barDiameter = section.RStop(BinaryResources.GetInt(1)).R.D
+                    cover = section.RStop(BinaryResources.GetInt(1)).CentreCoord
+                    barArea = section.RStop(BinaryResources.GetInt(1)).SteelArea
+                    barDiameter = section.RStop(BinaryResources.GetInt(1)).Bar.D
                 Else
-                    cover = section.RSbot(BinaryResources.GetInt(1)).C
-                    barArea = section.RSbot(BinaryResources.GetInt(1)).Ast
-                    barDiameter = section.RSbot(BinaryResources.GetInt(1)).R.D
+                    cover = section.RSbot(BinaryResources.GetInt(1)).CentreCoord
+                    barArea = section.RSbot(BinaryResources.GetInt(1)).SteelArea
+                    barDiameter = section.RSbot(BinaryResources.GetInt(1)).Bar.D
                 End If
                 effectiveDepth = totalHeight - cover
                 sectionWidth *= project.Span
@@ -1413,13 +1413,13 @@ Module ConcreteCodeDefaults
                 sectionWidth = section.FlangeWidth
                 totalHeight = section.Height
                 If isTop Then
-                    cover = section.RStop(BinaryResources.GetInt(1)).C
-                    barArea = section.RStop(BinaryResources.GetInt(1)).Ast
-                    barDiameter = section.RStop(BinaryResources.GetInt(1)).R.D
+                    cover = section.RStop(BinaryResources.GetInt(1)).CentreCoord
+                    barArea = section.RStop(BinaryResources.GetInt(1)).SteelArea
+                    barDiameter = section.RStop(BinaryResources.GetInt(1)).Bar.D
                 Else
-                    cover = section.RSbot(BinaryResources.GetInt(1)).C
-                    barArea = section.RSbot(BinaryResources.GetInt(1)).Ast
-                    barDiameter = section.RSbot(BinaryResources.GetInt(1)).R.D
+                    cover = section.RSbot(BinaryResources.GetInt(1)).CentreCoord
+                    barArea = section.RSbot(BinaryResources.GetInt(1)).SteelArea
+                    barDiameter = section.RSbot(BinaryResources.GetInt(1)).Bar.D
                 End If
                 effectiveDepth = totalHeight - cover
                 sectionWidth *= project.Span

@@ -513,29 +513,29 @@ Friend Class ConcreteRecSec
         SectionConcreteSection.Type = 0
         SectionConcreteSection.ConcMatIndex = Me.ConcreteId
         SectionConcreteSection.RebarMatIndex = Me.SteelRebarId
-        SectionConcreteSection.H = Me.H
+        SectionConcreteSection.Height = Me.H
         ' The rectangle is passed as a flanged shape whose web and flange both equal W.
-        SectionConcreteSection.Bf = Me.W
-        SectionConcreteSection.Tw = Me.W
+        SectionConcreteSection.FlangeWidth = Me.W
+        SectionConcreteSection.WebThickness = Me.W
         ReDim SectionConcreteSection.RStop(0)
         SectionConcreteSection.RStop(0) = New ReinforcementSet
-        SectionConcreteSection.RStop(0).R.D = Me.DlongTop
-        SectionConcreteSection.RStop(0).R.Name = Me.NameLongTop
+        SectionConcreteSection.RStop(0).Bar.D = Me.DlongTop
+        SectionConcreteSection.RStop(0).Bar.Name = Me.NameLongTop
         ' Area from diameter, where D = 20 gives 314.16. The top and bottom sets both use hcH as
         ' cover.
-        SectionConcreteSection.RStop(0).R.Ast = (Me.DlongTop ^ 2) * Math.PI / 4
-        SectionConcreteSection.RStop(0).N = Me.NlongTop
-        SectionConcreteSection.RStop(0).C = Me.hcH
+        SectionConcreteSection.RStop(0).Bar.Ast = (Me.DlongTop ^ 2) * Math.PI / 4
+        SectionConcreteSection.RStop(0).Position2 = Me.NlongTop
+        SectionConcreteSection.RStop(0).CentreCoord = Me.hcH
 
         ReDim SectionConcreteSection.RSbot(0)
         SectionConcreteSection.RSbot(0) = New ReinforcementSet
-        SectionConcreteSection.RSbot(0).R.D = Me.DlongBottom
-        SectionConcreteSection.RSbot(0).R.Name = Me.NameLongBottom
-        SectionConcreteSection.RSbot(0).R.Ast = (Me.DlongBottom ^ 2) * Math.PI / 4
-        SectionConcreteSection.RSbot(0).N = Me.NlongBottom
-        SectionConcreteSection.RSbot(0).C = Me.hcH
+        SectionConcreteSection.RSbot(0).Bar.D = Me.DlongBottom
+        SectionConcreteSection.RSbot(0).Bar.Name = Me.NameLongBottom
+        SectionConcreteSection.RSbot(0).Bar.Ast = (Me.DlongBottom ^ 2) * Math.PI / 4
+        SectionConcreteSection.RSbot(0).Position2 = Me.NlongBottom
+        SectionConcreteSection.RSbot(0).CentreCoord = Me.hcH
 
-        SectionConcreteSection.Sv = Me.ShearSpace
+        SectionConcreteSection.ShearSpacingVertical = Me.ShearSpace
         SectionConcreteSection.RSbot(0).Cclear = Me.hcClear
         SectionConcreteSection.RStop(0).Cclear = Me.hcClear
         SectionConcreteSection.ClearanceType = Me.ClearanceType
@@ -574,34 +574,34 @@ Friend Class ConcreteRecSec
     End Sub
     Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As ConcreteSection)
 
-        Me.H = concretesection.H
-        Me.W = concretesection.Bf
+        Me.H = concretesection.Height
+        Me.W = concretesection.FlangeWidth
         Me.Name = concretesection.Name
 
         ' Only the first top and bottom sets are read, so RStop and RSbot must each hold at least
         ' one entry. Cover and clear cover come from the top set.
-        Me.DlongTop = concretesection.RStop(0).R.D
-        Me.NameLongTop = concretesection.RStop(0).R.Name
+        Me.DlongTop = concretesection.RStop(0).Bar.D
+        Me.NameLongTop = concretesection.RStop(0).Bar.Name
         ' The diameter is recomputed from the bar area, so it overrides the R.D read two lines
         ' above. For example, Ast = 314.16 gives D = 20.
-        Me.DlongTop = Math.Sqrt(concretesection.RStop(0).R.Ast * 4 / System.Math.PI)
+        Me.DlongTop = Math.Sqrt(concretesection.RStop(0).Bar.Ast * 4 / System.Math.PI)
 
-        Me.NlongTop = concretesection.RStop(0).N
-        Me.hcH = concretesection.RStop(0).C
+        Me.NlongTop = concretesection.RStop(0).Position2
+        Me.hcH = concretesection.RStop(0).CentreCoord
 
-        Me.DlongBottom = concretesection.RSbot(0).R.D
-        Me.NameLongBottom = concretesection.RSbot(0).R.Name
+        Me.DlongBottom = concretesection.RSbot(0).Bar.D
+        Me.NameLongBottom = concretesection.RSbot(0).Bar.Name
         ' As for the top bars, the diameter comes from Ast rather than R.D.
-        Me.DlongBottom = Math.Sqrt(concretesection.RSbot(0).R.Ast * 4 / System.Math.PI)
-        Me.NlongBottom = concretesection.RSbot(0).N
-        Me.hcW = concretesection.RSbot(0).C
+        Me.DlongBottom = Math.Sqrt(concretesection.RSbot(0).Bar.Ast * 4 / System.Math.PI)
+        Me.NlongBottom = concretesection.RSbot(0).Position2
+        Me.hcW = concretesection.RSbot(0).CentreCoord
 
         Me.Atrans = concretesection.Rv.Ast
         Me.NameTrans = concretesection.Rv.Name
         Me.Nstirrups = concretesection.N_stirrup_legs
         Me.ConcreteId = concretesection.ConcMatIndex
         Me.SteelRebarId = concretesection.RebarMatIndex
-        Me.ShearSpace = concretesection.Sv
+        Me.ShearSpace = concretesection.ShearSpacingVertical
         Me.hcClear = concretesection.RStop(0).Cclear
         Me.ClearanceType = concretesection.ClearanceType
         ' This runs before the lists are refilled, and the lists are cleared first so repeated

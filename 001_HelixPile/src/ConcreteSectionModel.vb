@@ -64,14 +64,14 @@ Friend Class ConcreteSectionModel
         NlongBottom = 4
         NlongLeft = 0.2
         NlongRight = 0.2
-        DlongTop = CSng(CountryLookup.Rebars(3).D)
-        DlongBottom = CSng(CountryLookup.Rebars(3).D)
+        DlongTop = CSng(CountryLookup.Rebars(3).Diameter)
+        DlongBottom = CSng(CountryLookup.Rebars(3).Diameter)
         DlongRight = 0.2
         DlongLeft = 0.2
         TopRebarName = CountryLookup.Rebars(3).Name
         BottomRebarName = CountryLookup.Rebars(3).Name
         StirrupRebarName = CountryLookup.Rebars(0).Name
-        Atrans = CSng(CountryLookup.Rebars(0).Ast)
+        Atrans = CSng(CountryLookup.Rebars(0).SteelArea)
         Strans = 0.36
         Nstirrups = 1
         ParametrizationConcreteSection()
@@ -435,26 +435,26 @@ Friend Class ConcreteSectionModel
         SectionConcreteSection.WebThickness = Width
         ReDim SectionConcreteSection.RStop(0)
         SectionConcreteSection.RStop(0) = New SectionModule.RebarGroup
-        SectionConcreteSection.RStop(0).Bar.D = Me.DlongTop
+        SectionConcreteSection.RStop(0).Bar.Diameter = Me.DlongTop
         SectionConcreteSection.RStop(0).Bar.Name = Me.TopRebarName
-        SectionConcreteSection.RStop(0).Bar.Ast = DlongTop ^ 2 * Math.PI / 4
+        SectionConcreteSection.RStop(0).Bar.SteelArea = DlongTop ^ 2 * Math.PI / 4
         SectionConcreteSection.RStop(0).Position2 = Me.NlongTop
         SectionConcreteSection.RStop(0).CentreCoord = Me.CoverHeight
 
 
         ReDim SectionConcreteSection.RSbot(0)
         SectionConcreteSection.RSbot(0) = New SectionModule.RebarGroup
-        SectionConcreteSection.RSbot(0).Bar.D = Me.DlongBottom
+        SectionConcreteSection.RSbot(0).Bar.Diameter = Me.DlongBottom
         SectionConcreteSection.RSbot(0).Bar.Name = Me.BottomRebarName
-        SectionConcreteSection.RSbot(0).Bar.Ast = DlongBottom ^ 2 * Math.PI / 4
+        SectionConcreteSection.RSbot(0).Bar.SteelArea = DlongBottom ^ 2 * Math.PI / 4
         SectionConcreteSection.RSbot(0).Position2 = Me.NlongBottom
         SectionConcreteSection.RSbot(0).CentreCoord = Me.CoverHeight
         SectionConcreteSection.RSbot(0).Cclear = Me.hcClear
         SectionConcreteSection.RStop(0).Cclear = Me.hcClear
         SectionConcreteSection.ClearanceType = Me.ClearanceType
-        SectionConcreteSection.ShearRebar.Ast = Me.Atrans
+        SectionConcreteSection.ShearRebar.SteelArea = Me.Atrans
         SectionConcreteSection.ShearRebar.Name = Me.StirrupRebarName
-        SectionConcreteSection.ShearRebar.D = Math.Sqrt(4 * Me.Atrans / Math.PI)
+        SectionConcreteSection.ShearRebar.Diameter = Math.Sqrt(4 * Me.Atrans / Math.PI)
 
         SectionConcreteSection.N_stirrup_legs = Me.Nstirrups
         SectionConcreteSection.UseUserRebars = hasUserDefinedReinforcement
@@ -483,19 +483,19 @@ Friend Class ConcreteSectionModel
         Me.Height = CSng(x.Height)
         Me.Width = CSng(x.FlangeWidth)
         Name = x.Name
-        Me.DlongTop = CSng(x.RStop(0).Bar.D)
+        Me.DlongTop = CSng(x.RStop(0).Bar.Diameter)
         Me.TopRebarName = x.RStop(0).Bar.Name
-        Me.DlongTop = CSng(Math.Sqrt(4 * x.RStop(0).Bar.Ast / Math.PI))
+        Me.DlongTop = CSng(Math.Sqrt(4 * x.RStop(0).Bar.SteelArea / Math.PI))
         Me.NlongTop = CSng(x.RStop(0).Position2)
         Me.CoverHeight = CSng(x.RStop(0).CentreCoord)
-        Me.DlongBottom = CSng(x.RSbot(0).Bar.D)
+        Me.DlongBottom = CSng(x.RSbot(0).Bar.Diameter)
         Me.BottomRebarName = x.RSbot(0).Bar.Name
-        Me.DlongBottom = CSng(Math.Sqrt(4 * x.RSbot(0).Bar.Ast / Math.PI))
+        Me.DlongBottom = CSng(Math.Sqrt(4 * x.RSbot(0).Bar.SteelArea / Math.PI))
         Me.NlongBottom = CSng(x.RSbot(0).Position2)
         Me.CoverWidth = CSng(x.RSbot(0).CentreCoord)
         Me.hcClear = CSng(x.RStop(0).Cclear)
         Me.ClearanceType = x.ClearanceType
-        Me.Atrans = CSng(x.ShearRebar.Ast)
+        Me.Atrans = CSng(x.ShearRebar.SteelArea)
         StirrupRebarName = x.ShearRebar.Name
         Me.Nstirrups = CInt(x.N_stirrup_legs)
         Me.ConcreteId = x.ConcMatIndex
@@ -535,7 +535,7 @@ Friend Class ConcreteSectionModel
         Me.NlongBottom = barCount
         Me.TopRebarName = barName
         Me.BottomRebarName = barName
-        Me.Atrans = CSng(CountryLookup.Rebars(0).Ast)
+        Me.Atrans = CSng(CountryLookup.Rebars(0).SteelArea)
         StirrupRebarName = CountryLookup.Rebars(0).Name
         Me.ConcreteId = concreteIndex
         Me.SteelRebarId = steelIndex
@@ -548,9 +548,9 @@ Friend Class ConcreteSectionModel
             traina.X1 = 0
             traina.Y1 = 0
             traina.nBars = 1
-            traina.Bar.D = CDbl(barDiameter)
+            traina.Bar.Diameter = CDbl(barDiameter)
             traina.Bar.Name = CStr(barName)
-            traina.Bar.Ast = Math.PI * barDiameter ^ 2 / 4
+            traina.Bar.SteelArea = Math.PI * barDiameter ^ 2 / 4
             UserRebars.Add(traina)
         Else
             Me.hasUserDefinedReinforcement = False

@@ -389,7 +389,7 @@ Partial Module CostReports
 
                 Else
                     If MyWall.UsePlainConcrete = False Then
-                        A_rebar = MyWall.Diaphragm(0).RStop(0).Ast * CostPEr_st_S0.C_SLB.Mties
+                        A_rebar = MyWall.Diaphragm(0).RStop(0).SteelArea * CostPEr_st_S0.C_SLB.Mties
 
                     Else
                         A_rebar = 0.0#
@@ -405,7 +405,7 @@ Partial Module CostReports
 
                 Else
                     If MyWall.UsePlainConcrete = False Then
-                        A_rebar = MyWall.Diaphragm(0).RStop(0).Ast * CostPEr_st_S0.C_SLB.Mties
+                        A_rebar = MyWall.Diaphragm(0).RStop(0).SteelArea * CostPEr_st_S0.C_SLB.Mties
 
                     Else
                         A_rebar = 0.0#
@@ -419,7 +419,7 @@ Partial Module CostReports
 
                 Else
                     If MyWall.UsePlainConcrete = False Then
-                        A_rebar = MyWall.Diaphragm(0).RStop(0).Ast * CostPEr_st_S0.C_SLB.Mties
+                        A_rebar = MyWall.Diaphragm(0).RStop(0).SteelArea * CostPEr_st_S0.C_SLB.Mties
 
                     Else
                         A_rebar = 0.0#
@@ -428,7 +428,7 @@ Partial Module CostReports
 
                 End If
             Case 4
-                A_rebar = (MyWall.Diaphragm(0).RSbot(0).Ast + MyWall.Diaphragm(0).RStop(0).Ast) * CostPEr_st_S0.C_WALL.SW_RebarMatMultiplier
+                A_rebar = (MyWall.Diaphragm(0).RSbot(0).SteelArea + MyWall.Diaphragm(0).RStop(0).SteelArea) * CostPEr_st_S0.C_WALL.SW_RebarMatMultiplier
                 A_rebar = A_rebar / MyWall.S
 
             Case 5

@@ -461,7 +461,7 @@ Partial Module CostReports
             For iSlab = 0 To nStr
                 If StageCount(iSlab) > 0 Then
 
-                    As_Req_bot4_long_1(iSlab) = Database.Slabs(StrutList(iSlab).Index).RSbot(0).Ast + Database.Slabs(StrutList(iSlab).Index).RSbot(0).Ast
+                    As_Req_bot4_long_1(iSlab) = Database.Slabs(StrutList(iSlab).Index).RSbot(0).SteelArea + Database.Slabs(StrutList(iSlab).Index).RSbot(0).SteelArea
 
                     SLAB_LongBarsWeight_1(iSlab) = As_Req_bot4_long_1(iSlab) * StrutList(iSlab).Lfree * CST_FAC.C_SLB.Mties * dslb
                     ' Slab rebar weight, and the concrete volume below, are multiplied by the
@@ -483,7 +483,7 @@ Partial Module CostReports
             'Concerning the VOLUME of the slab quantities
             For iSlab_n = 0 To nStr
                 If StageCount(iSlab_n) > 0 Then
-                    SLAB_QuantitiesVolume_1(iSlab_n) = Database.Slabs(StrutList(iSlab_n).Index).H * StrutList(iSlab_n).Lfree * additional_slab_part_height
+                    SLAB_QuantitiesVolume_1(iSlab_n) = Database.Slabs(StrutList(iSlab_n).Index).Height * StrutList(iSlab_n).Lfree * additional_slab_part_height
                     SLAB_QuantitiesVolume_1(iSlab_n) *= StageCount(iSlab_n)
 
                     SLAB_QuantitiesVolume_Total_1 = SLAB_QuantitiesVolume_Total_1 + SLAB_QuantitiesVolume_1(iSlab_n)

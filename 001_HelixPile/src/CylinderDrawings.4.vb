@@ -305,7 +305,7 @@ Partial Module CylinderDrawings
             Dim sl As Double
             If k.HasExternalRC = True Then
                 sl = Me.Pile.Lexternal
-                _cachedObjects.Add(FunDrawPipe(k.ConcreteSection.H * CountryLookup.GeneralInfo().x, k.ConcreteSection.H * BinaryResources.GetDouble(17) * CountryLookup.GeneralInfo().x, Drawing.Color.LightGray, x, y,
+                _cachedObjects.Add(FunDrawPipe(k.ConcreteSection.Height * CountryLookup.GeneralInfo().x, k.ConcreteSection.Height * BinaryResources.GetDouble(17) * CountryLookup.GeneralInfo().x, Drawing.Color.LightGray, x, y,
                                   z, 0, sl, angle))
             End If
 
@@ -367,7 +367,7 @@ Partial Module CylinderDrawings
             Dim sl As Double
             If k.HasExternalRC = True Then
                 sl = Me.Pile.Lexternal
-                _cachedObjects.Add(FunDrawPipeDeformed(deformedShape, deformation, k.ConcreteSection.H * CountryLookup.GeneralInfo().x, k.ConcreteSection.H * BinaryResources.GetDouble(17) * CountryLookup.GeneralInfo().x, Drawing.Color.LightGray, x,
+                _cachedObjects.Add(FunDrawPipeDeformed(deformedShape, deformation, k.ConcreteSection.Height * CountryLookup.GeneralInfo().x, k.ConcreteSection.Height * BinaryResources.GetDouble(17) * CountryLookup.GeneralInfo().x, Drawing.Color.LightGray, x,
                                              y, z, 0, sl, jk))
             End If
 

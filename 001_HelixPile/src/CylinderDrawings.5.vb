@@ -50,7 +50,7 @@ Partial Module CylinderDrawings
                 Dim lL_rc As Double = Pile.Lexternal
 
 
-                drawPipe(anchor.ConcreteSection.H * CountryLookup.GeneralInfo.x, anchor.ConcreteSection.H * BinaryResources.GetDouble(17) * CountryLookup.GeneralInfo.x, Color.LightGray, x, y, z, lL_rc, view)
+                drawPipe(anchor.ConcreteSection.Height * CountryLookup.GeneralInfo.x, anchor.ConcreteSection.Height * BinaryResources.GetDouble(17) * CountryLookup.GeneralInfo.x, Color.LightGray, x, y, z, lL_rc, view)
 
             End If
 

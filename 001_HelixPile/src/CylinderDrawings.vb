@@ -169,7 +169,7 @@ Partial Module CylinderDrawings
                     If anchor.HasExternalPipe Then
                         fl = Math.Max(anchor.ExternalPipe.Dp * info.Span * nk, BinaryResources.GetDouble(11))
                     Else
-                        fl = Math.Max(anchor.ConcreteSection.H * info.Span * nk, BinaryResources.GetDouble(11))
+                        fl = Math.Max(anchor.ConcreteSection.Height * info.Span * nk, BinaryResources.GetDouble(11))
                     End If
 
                     extX = originX + (Pile.CoordX - Pile.Lexternal * Math.Cos(Pile.Angle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) * xk - sk) * qk * nk
@@ -218,7 +218,7 @@ Partial Module CylinderDrawings
                         End If
 
                         If (anchor.HasExternalPipe) Then bm = anchor.ExternalPipe.Dp
-                        If (anchor.HasExternalRC) Then bm = anchor.ConcreteSection.H
+                        If (anchor.HasExternalRC) Then bm = anchor.ConcreteSection.Height
                         cm = New SolidBrush(Color.DarkSlateGray)
                         If useAlpha Then cm.Color = Color.FromArgb(alpha, Color.DarkSlateGray)
                         dm = GeometryHelpers.ToRadians(Angle())
@@ -349,7 +349,7 @@ Partial Module CylinderDrawings
             End If
             If anchor.HasExternalRC Then
                 c = Pile.Lexternal
-                Dp2 = anchor.ConcreteSection.H
+                Dp2 = anchor.ConcreteSection.Height
             End If
 
             If c = BinaryResources.GetDouble(8) Then

@@ -22,11 +22,11 @@ Partial Module ShearDesign
 
         Public Function ConcreteSection_Return_Number_of_placed_bars(ByRef concrete_section As SectionModule.ConcreteSection, ByRef Demand As SectionXmlHelper.ElementForces, ByRef one_As As Double, ByRef barname As String, ByRef needed_As As Double, ByRef code As ConcreteCodeDefaults.ConcreteCode, ByRef report As FormulaFormatting.FractionBuilder, ByRef M3 As Boolean, ByRef Is_Component_Of_Column As Boolean, ByRef loading_combinations As ProjectInfoHelper.ProjectInfo2) As Integer
             If Not M3 Then
-                one_As = concrete_section.RSbot(BinaryResources.GetInt(1)).R.Ast
-                barname = concrete_section.RSbot(BinaryResources.GetInt(1)).R.Name
+                one_As = concrete_section.RSbot(BinaryResources.GetInt(1)).Bar.Ast
+                barname = concrete_section.RSbot(BinaryResources.GetInt(1)).Bar.Name
             Else
-                one_As = concrete_section.RStop(BinaryResources.GetInt(1)).R.Ast
-                barname = concrete_section.RStop(BinaryResources.GetInt(1)).R.Name
+                one_As = concrete_section.RStop(BinaryResources.GetInt(1)).Bar.Ast
+                barname = concrete_section.RStop(BinaryResources.GetInt(1)).Bar.Name
             End If
 
             Dim n_bars As Integer
@@ -41,11 +41,11 @@ Partial Module ShearDesign
                 Dim cover As Double
                 Dim max_spacing As Double
                 If Not M3 Then
-                    cover = concrete_section.RSbot(BinaryResources.GetInt(1)).C
-                    max_spacing = ACI_MaxTensileBarSpacing(concrete_section.SteelYieldStrength, cover, concrete_section.RSbot(BinaryResources.GetInt(1)).R, report, loading_combinations)
+                    cover = concrete_section.RSbot(BinaryResources.GetInt(1)).CentreCoord
+                    max_spacing = ACI_MaxTensileBarSpacing(concrete_section.SteelYieldStrength, cover, concrete_section.RSbot(BinaryResources.GetInt(1)).Bar, report, loading_combinations)
                 Else
-                    cover = concrete_section.RStop(BinaryResources.GetInt(1)).C
-                    max_spacing = ACI_MaxTensileBarSpacing(concrete_section.SteelYieldStrength, cover, concrete_section.RStop(BinaryResources.GetInt(1)).R, report, loading_combinations)
+                    cover = concrete_section.RStop(BinaryResources.GetInt(1)).CentreCoord
+                    max_spacing = ACI_MaxTensileBarSpacing(concrete_section.SteelYieldStrength, cover, concrete_section.RStop(BinaryResources.GetInt(1)).Bar, report, loading_combinations)
                 End If
                 Dim bars_by_spacing As Double = (concrete_section.WebThickness - BinaryResources.GetDouble(DepthDivisor) * cover) / max_spacing
                 If Int(bars_by_spacing) <> bars_by_spacing Then
@@ -272,9 +272,9 @@ Partial Module ShearDesign
                         End If
 
                         If M3 Then
-                            trial_section.RStop(BinaryResources.GetInt(1)).N = min_N_bars
+                            trial_section.RStop(BinaryResources.GetInt(1)).Position2 = min_N_bars
                         Else
-                            trial_section.RSbot(BinaryResources.GetInt(1)).N = min_N_bars
+                            trial_section.RSbot(BinaryResources.GetInt(1)).Position2 = min_N_bars
                         End If
 
                         'DETERMINE Design forces and FEM
@@ -304,9 +304,9 @@ Partial Module ShearDesign
                             Dim final_As As Double
 
                             If M3 Then
-                                final_As = (trial_section.RStop(BinaryResources.GetInt(1)).R.Ast * min_N_bars)
+                                final_As = (trial_section.RStop(BinaryResources.GetInt(1)).Bar.Ast * min_N_bars)
                             Else
-                                final_As = (trial_section.RSbot(BinaryResources.GetInt(1)).R.Ast * min_N_bars)
+                                final_As = (trial_section.RSbot(BinaryResources.GetInt(1)).Bar.Ast * min_N_bars)
                             End If
 
                             As_req = final_As

@@ -1687,7 +1687,7 @@ Module PathDetection
                     hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).PipeDiameter)
                     If Wal.ShaftIsGrouted Then hmaxz = Math.Max(hmaxz, Wal.ShaftGroutDiameter)
                     If CountryLookup.HelicalAnchors(Wal.Index).HasExternalPipe Then hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).ExternalPipe.Dp)
-                    If CountryLookup.HelicalAnchors(Wal.Index).HasExternalRC Then hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).ConcreteSection.H)
+                    If CountryLookup.HelicalAnchors(Wal.Index).HasExternalRC Then hmaxz = Math.Max(hmaxz, CountryLookup.HelicalAnchors(Wal.Index).ConcreteSection.Height)
 
                 Case 0
                     hmaxz = BinaryResources.GetFloat(20)

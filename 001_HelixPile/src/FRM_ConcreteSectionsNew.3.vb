@@ -133,8 +133,8 @@ Partial Public Class FRM_ConcreteSectionsNew
 
                 Me._sections(i).SetFcFy(CountryLookup.Project3D.Concrete, CountryLookup.Project3D.RebarSteel)
 
-                Me._sections(i).RSbot(0).R = Me._sections(i).RStop(0).R
-                Me._sections(i).RSbot(0).N = Me._sections(i).RStop(0).N
+                Me._sections(i).RSbot(0).Bar = Me._sections(i).RStop(0).Bar
+                Me._sections(i).RSbot(0).Position2 = Me._sections(i).RStop(0).Position2
                 Me._sections(i).ResetBasedOnExternalCasing(True)
                 Check_Number_of_stirrup_legs(Me._sections(i))
 
@@ -497,14 +497,14 @@ Partial Public Class FRM_ConcreteSectionsNew
         cScale = section.Theta * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
         Me.LeftCaptionLabel.Text = "tan(theta)=" & Math.Round(BinaryResources.GetDouble(9) / Math.Tan(cScale), BinaryResources.GetInt(2))
         Try
-            Me.NrbotBox.Text = section.RSbot(0).N
-            Me.RightTopTextBox.Text = section.RStop(0).N
+            Me.NrbotBox.Text = section.RSbot(0).Position2
+            Me.RightTopTextBox.Text = section.RStop(0).Position2
         Catch ex As Exception
 
         End Try
         Try
-            If section.RStop(0).R.Name <> "" Then
-                Me.RightTopComboBox.Text = section.RStop(0).R.Name
+            If section.RStop(0).Bar.Name <> "" Then
+                Me.RightTopComboBox.Text = section.RStop(0).Bar.Name
             Else
                 Me.RightTopComboBox.Text = "-"
             End If
@@ -513,8 +513,8 @@ Partial Public Class FRM_ConcreteSectionsNew
 
         End Try
         Try
-            If section.RSbot(0).R.Name <> "" Then
-                Me.RightBottomComboBox.Text = section.RSbot(0).R.Name
+            If section.RSbot(0).Bar.Name <> "" Then
+                Me.RightBottomComboBox.Text = section.RSbot(0).Bar.Name
             Else
                 Me.RightBottomComboBox.Text = "-"
             End If

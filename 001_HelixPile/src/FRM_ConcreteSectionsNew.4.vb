@@ -224,23 +224,23 @@ Partial Public Class FRM_ConcreteSectionsNew
 
         Try
             If RightTopComboBox.Text = "" Then
-                a.RStop(0).R.Name = ""
+                a.RStop(0).Bar.Name = ""
             Else
-                a.RStop(0).R.Name = RightTopComboBox.Text
-                a.RSbot(0).R.Name = RightBottomComboBox.Text
-                a.RStop(0).R = SlabDesign.RebarFrom(CountryLookup.Rebars(), a.RStop(0).R.Name)
-                a.RSbot(0).R = SlabDesign.RebarFrom(CountryLookup.Rebars(), a.RSbot(0).R.Name)
+                a.RStop(0).Bar.Name = RightTopComboBox.Text
+                a.RSbot(0).Bar.Name = RightBottomComboBox.Text
+                a.RStop(0).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), a.RStop(0).Bar.Name)
+                a.RSbot(0).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), a.RSbot(0).Bar.Name)
                 If Not a.RSleft Is Nothing Then
-                    a.RSleft(0).R.Name = RightTopComboBox.Text
-                    a.RSleft(0).R = SlabDesign.RebarFrom(CountryLookup.Rebars(), a.RStop(0).R.Name)
+                    a.RSleft(0).Bar.Name = RightTopComboBox.Text
+                    a.RSleft(0).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), a.RStop(0).Bar.Name)
                 End If
                 If Not a.RSright Is Nothing Then
-                    a.RSright(0).R = SlabDesign.RebarFrom(CountryLookup.Rebars(), a.RStop(0).R.Name)
-                    a.RSright(0).R.Name = RightTopComboBox.Text
+                    a.RSright(0).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), a.RStop(0).Bar.Name)
+                    a.RSright(0).Bar.Name = RightTopComboBox.Text
                 End If
             End If
         Catch ef As Exception
-            a.RStop(0).R.Name = ""
+            a.RStop(0).Bar.Name = ""
 
         End Try
 

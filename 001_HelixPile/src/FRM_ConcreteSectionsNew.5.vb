@@ -154,9 +154,9 @@ Partial Public Class FRM_ConcreteSectionsNew
         Dim rebt As String = sender.Text
         Dim tmpIndex As Integer = SectionList.SelectedIndex
         Try
-            _sections(tmpIndex).RSbot(0).R = SlabDesign.RebarFrom(CountryLookup.Rebars(), rebt)
-            _sections(tmpIndex).RSbot(0).R.Ast = Math.Round(_sections(tmpIndex).RSbot(0).R.Ast, 2)
-            _sections(tmpIndex).RSbot(0).Ast = Math.Round(_sections(tmpIndex).RSbot(0).N * _sections(tmpIndex).RSbot(0).R.Ast, 2)
+            _sections(tmpIndex).RSbot(0).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), rebt)
+            _sections(tmpIndex).RSbot(0).Bar.Ast = Math.Round(_sections(tmpIndex).RSbot(0).Bar.Ast, 2)
+            _sections(tmpIndex).RSbot(0).SteelArea = Math.Round(_sections(tmpIndex).RSbot(0).Position2 * _sections(tmpIndex).RSbot(0).Bar.Ast, 2)
         Catch
         End Try
         With SectionList
@@ -189,13 +189,13 @@ Salto:
         Dim rebt As String = sender.Text
         Dim tmpIndex As Integer = SectionList.SelectedIndex
         Try
-            _sections(tmpIndex).RStop(0).R = SlabDesign.RebarFrom(CountryLookup.Rebars(), rebt)
-            _sections(tmpIndex).RStop(0).R.Ast = Math.Round(_sections(tmpIndex).RStop(0).R.Ast, 2)
-            _sections(tmpIndex).RStop(0).Ast = Math.Round(_sections(tmpIndex).RStop(0).N * _sections(tmpIndex).RStop(0).R.Ast, 2)
+            _sections(tmpIndex).RStop(0).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), rebt)
+            _sections(tmpIndex).RStop(0).Bar.Ast = Math.Round(_sections(tmpIndex).RStop(0).Bar.Ast, 2)
+            _sections(tmpIndex).RStop(0).SteelArea = Math.Round(_sections(tmpIndex).RStop(0).Position2 * _sections(tmpIndex).RStop(0).Bar.Ast, 2)
             If _pendingCount = 1 Then
-                _sections(tmpIndex).RSbot(0).R = _sections(tmpIndex).RStop(0).R
-                _sections(tmpIndex).RSbot(0).N = _sections(tmpIndex).RStop(0).N
-                _sections(tmpIndex).RSbot(0).Ast = _sections(tmpIndex).RStop(0).Ast
+                _sections(tmpIndex).RSbot(0).Bar = _sections(tmpIndex).RStop(0).Bar
+                _sections(tmpIndex).RSbot(0).Position2 = _sections(tmpIndex).RStop(0).Position2
+                _sections(tmpIndex).RSbot(0).SteelArea = _sections(tmpIndex).RStop(0).SteelArea
             End If
         Catch
         End Try
@@ -231,7 +231,7 @@ Salto:
         Dim tmpIndex As Integer = SectionList.SelectedIndex
         Try
             _sections(tmpIndex).ShearRebar = SlabDesign.RebarFrom(CountryLookup.Rebars(), rebt)
-            _sections(tmpIndex).ShearRebar.Ast = Math.Round(_sections(tmpIndex).ShearRebar.Ast, 2)
+            _sections(tmpIndex).ShearRebar.SteelArea = Math.Round(_sections(tmpIndex).ShearRebar.SteelArea, 2)
             SetAndUpdateCvaluesAndTextBoxes(_sections(tmpIndex))
         Catch
         End Try
@@ -283,9 +283,9 @@ Salto:
         InputErrorProvider.SetError(sender, "")
         Dim unitario As String = sender.Text
         Dim tmpIndex As Integer = SectionList.SelectedIndex
-        _sections(tmpIndex).ShearRebar.Ast = sender.Text
-        Dim d As Double = Math.Sqrt(4 * Math.PI * _sections(tmpIndex).ShearRebar.Ast / Math.PI)
-        _sections(tmpIndex).ShearRebar.D = d
+        _sections(tmpIndex).ShearRebar.SteelArea = sender.Text
+        Dim d As Double = Math.Sqrt(4 * Math.PI * _sections(tmpIndex).ShearRebar.SteelArea / Math.PI)
+        _sections(tmpIndex).ShearRebar.Diameter = d
         Me.Invalidate()
     End Sub
     Private Sub TXT_RV_As_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
@@ -308,11 +308,11 @@ Salto:
         Dim tmpIndex As Integer = SectionList.SelectedIndex
 
 
-        _sections(tmpIndex).RStop(0).N = sender.Text
+        _sections(tmpIndex).RStop(0).Position2 = sender.Text
         If Not LeftPanel.Visible Then
             Try
-                _sections(tmpIndex).RSbot(0).N = sender.Text
-                NrbotBox.Text = _sections(tmpIndex).RSbot(0).N
+                _sections(tmpIndex).RSbot(0).Position2 = sender.Text
+                NrbotBox.Text = _sections(tmpIndex).RSbot(0).Position2
             Catch ex As Exception
             End Try
         End If
@@ -325,7 +325,7 @@ Salto:
         InputErrorProvider.SetError(sender, "")
         Dim rebt As String = sender.Text
         Dim tmpIndex As Integer = SectionList.SelectedIndex
-        _sections(tmpIndex).RSbot(0).N = sender.Text
+        _sections(tmpIndex).RSbot(0).Position2 = sender.Text
         ResetDetailedSection(tmpIndex)
         Me.Invalidate()
     End Sub

@@ -9,7 +9,7 @@ Partial Public Class FRM_ConcreteSectionsNew
         If j >= 0 Then
 
             Me._sections(i).ShearRebar = SlabDesign.RebarFrom(CountryLookup.Rebars(), m)
-            Me._sections(i).ShearRebar.Ast = Math.Round(Me._sections(i).ShearRebar.Ast, 8)
+            Me._sections(i).ShearRebar.SteelArea = Math.Round(Me._sections(i).ShearRebar.SteelArea, 8)
 
         End If
         SetAndUpdateCvaluesAndTextBoxes(Me._sections(i))

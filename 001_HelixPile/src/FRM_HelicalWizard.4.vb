@@ -517,7 +517,7 @@ Partial Public Class FRM_HelicalWizard
         Dim i_Conc As Integer = CmbConcreteGrade.SelectedIndex
         Dim i_rebar As Integer = CmbRebarGrade.SelectedIndex
         SetConcRebarMaterialIndexes(i_Conc, i_rebar)
-        CSection.WizardInput(ResultTextBox.Text, SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).D, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, i_Conc, i_rebar)
+        CSection.WizardInput(ResultTextBox.Text, SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Diameter, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, i_Conc, i_rebar)
 
         CSection.Name = TextDecoder.Decode("", 61441) & ResultTextBox.Text & "x" & ResultTextBox.Text
         CSection.ParametrizationConcreteSection()
@@ -570,7 +570,7 @@ Partial Public Class FRM_HelicalWizard
         SetConcRebarMaterialIndexes(i_Conc, i_rebar)
 
 
-        CSection.WizardInput(ResultTextBox.Text, SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Ast, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, i_Conc, i_rebar)
+        CSection.WizardInput(ResultTextBox.Text, SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).SteelArea, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, i_Conc, i_rebar)
         CSection.ParametrizationConcreteSection()
         CSection.Name = GeometryHelpers.ConfigTextTwo & ResultTextBox.Text
 

@@ -15,7 +15,7 @@ Partial Public Class FRM_HelicalWizard
 
         SetConcRebarMaterialIndexes(MaxConcIndex, MaxBarIndex)
 
-        R.WizardInput(ResultTextBox.Text, SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Ast, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, MaxConcIndex, MaxBarIndex)
+        R.WizardInput(ResultTextBox.Text, SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).SteelArea, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, MaxConcIndex, MaxBarIndex)
 
         R.ParametrizationConcreteSection()
         R.Name = GeometryHelpers.ConfigTextTwo & ResultTextBox.Text
@@ -66,7 +66,7 @@ Partial Public Class FRM_HelicalWizard
 
         Rstiff = New CircularConcreteSection("Tubular stiffened core")
 
-        Rstiff.WizardInput(FixedLengthTextBox3.Text, FixedLengthTextBox3.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Ast, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, ConcreteIndex, RebarsIndex)
+        Rstiff.WizardInput(FixedLengthTextBox3.Text, FixedLengthTextBox3.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).SteelArea, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, ConcreteIndex, RebarsIndex)
         Rstiff.WizardInputSteel(RuraMocna, False)
         Rstiff.ParametrizationConcreteSection()
 
@@ -76,7 +76,7 @@ Partial Public Class FRM_HelicalWizard
         Dim Rgrout As CircularConcreteSection
         Rgrout = New CircularConcreteSection("Tubular Grout")
 
-        Rgrout.WizardInput(ResultTextBox.Text, ResultTextBox.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Ast, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, ConcreteIndex, RebarsIndex)
+        Rgrout.WizardInput(ResultTextBox.Text, ResultTextBox.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).SteelArea, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, ConcreteIndex, RebarsIndex)
         Rgrout.ParametrizationConcreteSection()
 
         Pileparts.Add(Rgrout)
@@ -226,7 +226,7 @@ Partial Public Class FRM_HelicalWizard
             Dim Rstiff As CircularConcreteSection
             Rstiff = New CircularConcreteSection("RC Caisson Head")
 
-            Rstiff.WizardInput(FixedLengthTextBox3.Text, FixedLengthTextBox3.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Ast, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, MaxConcIndex, MaxBarIndex)
+            Rstiff.WizardInput(FixedLengthTextBox3.Text, FixedLengthTextBox3.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).SteelArea, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, MaxConcIndex, MaxBarIndex)
             Rstiff.WizardInputSteel(RuraMocna, False)
 
             Rstiff.ParametrizationConcreteSection()
@@ -237,7 +237,7 @@ Partial Public Class FRM_HelicalWizard
             Dim Rstiffreduced As CircularConcreteSection
             Rstiffreduced = New CircularConcreteSection("RC Caisson Head")
 
-            Rstiffreduced.WizardInput(FixedLengthTextBox3.Text, FixedLengthTextBox3.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Ast, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, MaxConcIndex, MaxBarIndex)
+            Rstiffreduced.WizardInput(FixedLengthTextBox3.Text, FixedLengthTextBox3.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).SteelArea, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, MaxConcIndex, MaxBarIndex)
 
             Rstiffreduced.ParametrizationConcreteSection()
 
@@ -249,7 +249,7 @@ Partial Public Class FRM_HelicalWizard
             Dim Rgrout As CircularConcreteSection
             Rgrout = New CircularConcreteSection("RC Caisson Tip")
 
-            Rgrout.WizardInput(ResultTextBox.Text, ResultTextBox.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Ast, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, MaxConcIndex, MaxBarIndex)
+            Rgrout.WizardInput(ResultTextBox.Text, ResultTextBox.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).SteelArea, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, MaxConcIndex, MaxBarIndex)
             Rgrout.ParametrizationConcreteSection()
 
             Pileparts.Add(Rgrout)
@@ -263,7 +263,7 @@ Partial Public Class FRM_HelicalWizard
             Dim Rstiff As CircularConcreteSection
             Rstiff = New CircularConcreteSection("RC Caisson Head")
 
-            Rstiff.WizardInput(FixedLengthTextBox3.Text, FixedLengthTextBox3.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Ast, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, MaxConcIndex, MaxBarIndex)
+            Rstiff.WizardInput(FixedLengthTextBox3.Text, FixedLengthTextBox3.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).SteelArea, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, MaxConcIndex, MaxBarIndex)
             Rstiff.WizardInputSteel(RuraMocna, False)
 
             Rstiff.ParametrizationConcreteSection()
@@ -274,7 +274,7 @@ Partial Public Class FRM_HelicalWizard
             Dim ProfilFirst As CircularConcreteSection
             ProfilFirst = New CircularConcreteSection("RC Caisson Head")
 
-            ProfilFirst.WizardInput(ResultTextBox.Text, ResultTextBox.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Ast, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, MaxConcIndex, MaxBarIndex)
+            ProfilFirst.WizardInput(ResultTextBox.Text, ResultTextBox.Text - DsH + SecondaryTextBox2.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).SteelArea, TxtCover.Text, CountryLookup.Rebars(CmbRebarSize.SelectedIndex).Name, MaxConcIndex, MaxBarIndex)
 
             ProfilFirst.ParametrizationConcreteSection()
             Pileparts.Add(ProfilFirst)

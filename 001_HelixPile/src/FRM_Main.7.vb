@@ -41,20 +41,20 @@ Partial Public Class FRM_Main
 
             caseIndex = -1
             Dim lastStage As Integer
-            lastStage = SoilCodeDefaults.Columns(pileCode).S.Count - 1
-            If SoilCodeDefaults.Columns(pileCode).S(0).RiskBasedMethodForPileCapacity > 0 Then
+            lastStage = SoilCodeDefaults.Columns(pileCode).Cases.Count - 1
+            If SoilCodeDefaults.Columns(pileCode).Cases(0).RiskBasedMethodForPileCapacity > 0 Then
                 Dim msg As String = "Do you want to assign to all Design Sections these risk assessment settings\n that correspond to the Current Pile Code?"
                 If MsgBox(msg, MsgBoxStyle.YesNo, UnitConversions.AppTitle & " Pile code settings") = vbYes Then
                     Dim riskSettings As New FRM_RiskSettings(CountryLookup.Project3D.DesignSections(currentSection), 0)
                 End If
                 For k As Integer = 0 To CountryLookup.Project3D.DesignSections(currentSection).GetNumberOfStages()
-                    CountryLookup.Project3D.DesignSections(currentSection).Stages(k).GeneralInfo.cn.RiskMethod = SoilCodeDefaults.Columns(pileCode).S(0).RiskBasedMethodForPileCapacity
+                    CountryLookup.Project3D.DesignSections(currentSection).Stages(k).GeneralInfo.cn.RiskMethod = SoilCodeDefaults.Columns(pileCode).Cases(0).RiskBasedMethodForPileCapacity
                 Next
                 Call UpdateNewGUIdesignSection(CountryLookup.Project3D.DesignSections(currentSection), CountryLookup.Project3D.DesignSections(currentSection).Stages(CountryLookup.Project3D.DesignSections(currentSection).CurrentStage))
             End If
             For i = 0 To lastStage
 
-                If SoilCodeDefaults.Columns(pileCode).S(i).UseOnlyInSlope = False Then
+                If SoilCodeDefaults.Columns(pileCode).Cases(i).UseOnlyInSlope = False Then
                     ' # (1° Φάση) Πριν από τον υπολογισμό δημιουργούμε το DS που θα χρησιμοποιηθεί για τις παραμέτρους που σχετίζονται με την άντληση των αποτελεσμάτων υπολογισμού
 
                     indexColumn = upperBound + 1 + i
@@ -88,10 +88,10 @@ Partial Public Class FRM_Main
                     ReDim Preserve aKinks(caseIndex)
 
                     index2Cases(caseIndex) = indexColumn2
-                    codeOK(caseIndex) = SoilCodeDefaults.Columns(pileCode).S(i).LinkCaseToSpecificSlopeCase
-                    aKinks(caseIndex) = SoilCodeDefaults.Columns(pileCode).S(i).SlopeLinkCase
+                    codeOK(caseIndex) = SoilCodeDefaults.Columns(pileCode).Cases(i).LinkCaseToSpecificSlopeCase
+                    aKinks(caseIndex) = SoilCodeDefaults.Columns(pileCode).Cases(i).SlopeLinkCase
 
-                    CountryLookup.Project3D.DesignSections(indexColumn2).Name = CStr(currentSection) & "_" & SoilCodeDefaults.Columns(pileCode).Name & "_" & SoilCodeDefaults.Columns(pileCode).S(i).Name
+                    CountryLookup.Project3D.DesignSections(indexColumn2).Name = CStr(currentSection) & "_" & SoilCodeDefaults.Columns(pileCode).Name & "_" & SoilCodeDefaults.Columns(pileCode).Cases(i).Name
 
                     CountryLookup.Project3D.DesignSections(indexColumn2).BoringIndex = CountryLookup.Project3D.DesignSections(indexColumn2).BoringIndex
                     CountryLookup.Project3D.DesignSections(indexColumn2).LinkToDesignSection = True

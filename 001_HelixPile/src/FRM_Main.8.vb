@@ -185,13 +185,13 @@ Partial Public Class FRM_Main
                 If section.Stages(i).UseMultipleCodes = 0 Then
                     f = SoilCodeDefaults.Columns(section.Stages(i).SoilCode_Index).Name &
                                 TextDecoder.Decode("حالت", 60210)
-                    f &= SoilCodeDefaults.Columns(section.Stages(i).SoilCode_Index).S(section.Stages(i).SoilCode_Case).Name
+                    f &= SoilCodeDefaults.Columns(section.Stages(i).SoilCode_Index).Cases(section.Stages(i).SoilCode_Case).Name
 
-                    If SoilCodeDefaults.Columns(section.Stages(i).SoilCode_Index).S(section.Stages(i).SoilCode_Case).UseWallFS Then
+                    If SoilCodeDefaults.Columns(section.Stages(i).SoilCode_Index).Cases(section.Stages(i).SoilCode_Case).UseWallFS Then
                         BearingFsInput.Enabled = 0
                         FsShaftTextBox.Enabled = BearingFsInput.Enabled
                     End If
-                    If SoilCodeDefaults.Columns(section.Stages(i).SoilCode_Index).S(section.Stages(i).SoilCode_Case).AllowFSgeoUSER = 0 Then
+                    If SoilCodeDefaults.Columns(section.Stages(i).SoilCode_Index).Cases(section.Stages(i).SoilCode_Case).AllowFSgeoUSER = 0 Then
                         FsGeoGroup.Enabled = 0
                     End If
                     If SoilCodeDefaults.Columns(section.Stages(i).SoilCode_Index).b Then

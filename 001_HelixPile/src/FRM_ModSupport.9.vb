@@ -97,7 +97,7 @@ Partial Public Class FRM_ModSupport
                 angle = BinaryResources.GetDouble(466)
                 spacing = STextBox.Text
 
-                Dim minSpacing As Double = Math.Round(CountryLookup.Project3D.Slabs(support.Index).Bf * CountryLookup.Project3D.GeneralInfo.UnitFactor, 3)
+                Dim minSpacing As Double = Math.Round(CountryLookup.Project3D.Slabs(support.Index).FlangeWidth * CountryLookup.Project3D.GeneralInfo.UnitFactor, 3)
 
                 If spacing < minSpacing Then
                     If UnitConversions.StageCount <> 0 Then

@@ -322,7 +322,7 @@ Public Class FRM_SlabSections
         Index = LstSections.SelectedIndex
         Try
             ConcreteSections(Index).BottomRebars(0) = RebarFrom(Rebars, txt)
-            ConcreteSections(Index).BottomRebars(0).Ast = Round(ConcreteSections(Index).BottomRebars(0).Ast, 3)
+            ConcreteSections(Index).BottomRebars(0).SteelArea = Round(ConcreteSections(Index).BottomRebars(0).SteelArea, 3)
         Catch ex As Exception
         End Try
 
@@ -360,7 +360,7 @@ Public Class FRM_SlabSections
         Index = LstSections.SelectedIndex
         Try
             ConcreteSections(Index).BottomRebars2(0) = RebarFrom(Rebars, txt)
-            ConcreteSections(Index).BottomRebars2(0).Ast = Round(ConcreteSections(Index).BottomRebars2(0).Ast, 3)
+            ConcreteSections(Index).BottomRebars2(0).SteelArea = Round(ConcreteSections(Index).BottomRebars2(0).SteelArea, 3)
         Catch ex As Exception
         End Try
 

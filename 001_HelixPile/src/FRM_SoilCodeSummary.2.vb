@@ -30,11 +30,11 @@ Partial Public Class FRM_SoilCodeSummary
 
             End Try
             CaseGrid.Item(BinaryResources.GetInt(3), selectedRows(rowIndex)).Value = SoilCodeDefaults.Columns(codeIndex).Name
-            CaseGrid.Item(BinaryResources.GetInt(2), selectedRows(rowIndex)).Value = SoilCodeDefaults.Columns(codeIndex).S(caseIndex).Name
+            CaseGrid.Item(BinaryResources.GetInt(2), selectedRows(rowIndex)).Value = SoilCodeDefaults.Columns(codeIndex).Cases(caseIndex).Name
          Next
 
          Try
-            UpdateCaseGrid(SoilCodeDefaults.Columns(codeIndex).S(caseIndex))
+            UpdateCaseGrid(SoilCodeDefaults.Columns(codeIndex).Cases(caseIndex))
          Catch ex As Exception
 
          End Try
@@ -101,85 +101,85 @@ Partial Public Class FRM_SoilCodeSummary
    Private Sub UpdateROWfromCB(ByVal rowIndex As Integer, ByVal grid As DataGridView, ByVal codeSet As SoilCodeSet, ByVal caseIndex As Integer)
 
       grid.Item(0, rowIndex).Value = codeSet.Name
-      grid.Item(1, rowIndex).Value = codeSet.S(caseIndex).Name
+      grid.Item(1, rowIndex).Value = codeSet.Cases(caseIndex).Name
 
-      grid.Item(BinaryResources.GetInt(3), rowIndex).Value = codeSet.S(caseIndex).IsService
-      grid.Item(BinaryResources.GetInt(2), rowIndex).Value = codeSet.S(caseIndex).F_Fr
-      grid.Item(BinaryResources.GetInt(15), rowIndex).Value = codeSet.S(caseIndex).F_C
-      grid.Item(BinaryResources.GetInt(16), rowIndex).Value = codeSet.S(caseIndex).F_Su
-      grid.Item(BinaryResources.GetInt(17), rowIndex).Value = codeSet.S(caseIndex).F_Wall
-      grid.Item(BinaryResources.GetInt(18), rowIndex).Value = codeSet.S(caseIndex).F_LV
-      grid.Item(BinaryResources.GetInt(19), rowIndex).Value = codeSet.S(caseIndex).F_LP
-      grid.Item(BinaryResources.GetInt(20), rowIndex).Value = codeSet.S(caseIndex).F_ANCH_T
-      grid.Item(BinaryResources.GetInt(21), rowIndex).Value = codeSet.S(caseIndex).F_ANCH_P
-      grid.Item(BinaryResources.GetInt(22), rowIndex).Value = codeSet.S(caseIndex).F_EQ
-      grid.Item(BinaryResources.GetInt(23), rowIndex).Value = codeSet.S(caseIndex).F_gDSTAB
-      grid.Item(BinaryResources.GetInt(24), rowIndex).Value = codeSet.S(caseIndex).F_gSTAB
-      grid.Item(BinaryResources.GetInt(25), rowIndex).Value = codeSet.S(caseIndex).F_RES
-      grid.Item(BinaryResources.GetInt(26), rowIndex).Value = codeSet.S(caseIndex).F_DriveEarth
-      grid.Item(BinaryResources.GetInt(27), rowIndex).Value = codeSet.S(caseIndex).F_WaterDR
-      grid.Item(BinaryResources.GetInt(28), rowIndex).Value = codeSet.S(caseIndex).F_WaterRES
+      grid.Item(BinaryResources.GetInt(3), rowIndex).Value = codeSet.Cases(caseIndex).IsService
+      grid.Item(BinaryResources.GetInt(2), rowIndex).Value = codeSet.Cases(caseIndex).F_Fr
+      grid.Item(BinaryResources.GetInt(15), rowIndex).Value = codeSet.Cases(caseIndex).F_C
+      grid.Item(BinaryResources.GetInt(16), rowIndex).Value = codeSet.Cases(caseIndex).F_Su
+      grid.Item(BinaryResources.GetInt(17), rowIndex).Value = codeSet.Cases(caseIndex).F_Wall
+      grid.Item(BinaryResources.GetInt(18), rowIndex).Value = codeSet.Cases(caseIndex).F_LV
+      grid.Item(BinaryResources.GetInt(19), rowIndex).Value = codeSet.Cases(caseIndex).F_LP
+      grid.Item(BinaryResources.GetInt(20), rowIndex).Value = codeSet.Cases(caseIndex).F_ANCH_T
+      grid.Item(BinaryResources.GetInt(21), rowIndex).Value = codeSet.Cases(caseIndex).F_ANCH_P
+      grid.Item(BinaryResources.GetInt(22), rowIndex).Value = codeSet.Cases(caseIndex).F_EQ
+      grid.Item(BinaryResources.GetInt(23), rowIndex).Value = codeSet.Cases(caseIndex).F_gDSTAB
+      grid.Item(BinaryResources.GetInt(24), rowIndex).Value = codeSet.Cases(caseIndex).F_gSTAB
+      grid.Item(BinaryResources.GetInt(25), rowIndex).Value = codeSet.Cases(caseIndex).F_RES
+      grid.Item(BinaryResources.GetInt(26), rowIndex).Value = codeSet.Cases(caseIndex).F_DriveEarth
+      grid.Item(BinaryResources.GetInt(27), rowIndex).Value = codeSet.Cases(caseIndex).F_WaterDR
+      grid.Item(BinaryResources.GetInt(28), rowIndex).Value = codeSet.Cases(caseIndex).F_WaterRES
 
-      grid.Item(BinaryResources.GetInt(14), rowIndex).Value = codeSet.S(caseIndex).F_HYDgSTAB
-      grid.Item(BinaryResources.GetInt(66), rowIndex).Value = codeSet.S(caseIndex).F_HYDgDST
-      grid.Item(BinaryResources.GetInt(42), rowIndex).Value = codeSet.S(caseIndex).UseGlobalMultiplierInParatie
+      grid.Item(BinaryResources.GetInt(14), rowIndex).Value = codeSet.Cases(caseIndex).F_HYDgSTAB
+      grid.Item(BinaryResources.GetInt(66), rowIndex).Value = codeSet.Cases(caseIndex).F_HYDgDST
+      grid.Item(BinaryResources.GetInt(42), rowIndex).Value = codeSet.Cases(caseIndex).UseGlobalMultiplierInParatie
 
-      grid.Item(BinaryResources.GetInt(67), rowIndex).Value = codeSet.S(caseIndex).UseWallFS
+      grid.Item(BinaryResources.GetInt(67), rowIndex).Value = codeSet.Cases(caseIndex).UseWallFS
 
-      Select Case codeSet.S(caseIndex).AllowFSgeoUSER
+      Select Case codeSet.Cases(caseIndex).AllowFSgeoUSER
          Case True
             grid.Item(BinaryResources.GetInt(68), rowIndex).Value = 0
          Case False
             grid.Item(BinaryResources.GetInt(68), rowIndex).Value = 1
       End Select
 
-      grid.Item(BinaryResources.GetInt(69), rowIndex).Value = codeSet.S(caseIndex).F_Qskin
-      grid.Item(BinaryResources.GetInt(70), rowIndex).Value = codeSet.S(caseIndex).F_QskinNails
-      grid.Item(BinaryResources.GetInt(71), rowIndex).Value = codeSet.S(caseIndex).F_PL
-      grid.Item(BinaryResources.GetInt(72), rowIndex).Value = codeSet.S(caseIndex).F_FrNailM
-      grid.Item(BinaryResources.GetInt(73), rowIndex).Value = codeSet.S(caseIndex).F_CnailM
-      grid.Item(BinaryResources.GetInt(74), rowIndex).Value = codeSet.S(caseIndex).F_SuNailM
+      grid.Item(BinaryResources.GetInt(69), rowIndex).Value = codeSet.Cases(caseIndex).F_Qskin
+      grid.Item(BinaryResources.GetInt(70), rowIndex).Value = codeSet.Cases(caseIndex).F_QskinNails
+      grid.Item(BinaryResources.GetInt(71), rowIndex).Value = codeSet.Cases(caseIndex).F_PL
+      grid.Item(BinaryResources.GetInt(72), rowIndex).Value = codeSet.Cases(caseIndex).F_FrNailM
+      grid.Item(BinaryResources.GetInt(73), rowIndex).Value = codeSet.Cases(caseIndex).F_CnailM
+      grid.Item(BinaryResources.GetInt(74), rowIndex).Value = codeSet.Cases(caseIndex).F_SuNailM
 
-      grid.Item(BinaryResources.GetInt(75), rowIndex).Value = codeSet.S(caseIndex).UseFS_STR_Nails
-      grid.Item(BinaryResources.GetInt(76), rowIndex).Value = codeSet.S(caseIndex).FS_STR_NAILS
-      grid.Item(BinaryResources.GetInt(43), rowIndex).Value = codeSet.S(caseIndex).DivideRatEnd
+      grid.Item(BinaryResources.GetInt(75), rowIndex).Value = codeSet.Cases(caseIndex).UseFS_STR_Nails
+      grid.Item(BinaryResources.GetInt(76), rowIndex).Value = codeSet.Cases(caseIndex).FS_STR_NAILS
+      grid.Item(BinaryResources.GetInt(43), rowIndex).Value = codeSet.Cases(caseIndex).DivideRatEnd
 
 
-      grid.Item(BinaryResources.GetInt(77), rowIndex).Value = codeSet.S(caseIndex).UseFS_STR_SoinNailFacing
-      grid.Item(BinaryResources.GetInt(78), rowIndex).Value = codeSet.S(caseIndex).FS_STR_SoilNailFacing
-      grid.Item(BinaryResources.GetInt(79), rowIndex).Value = codeSet.S(caseIndex).FS_STR_SoilNailFacingPermanent
+      grid.Item(BinaryResources.GetInt(77), rowIndex).Value = codeSet.Cases(caseIndex).UseFS_STR_SoinNailFacing
+      grid.Item(BinaryResources.GetInt(78), rowIndex).Value = codeSet.Cases(caseIndex).FS_STR_SoilNailFacing
+      grid.Item(BinaryResources.GetInt(79), rowIndex).Value = codeSet.Cases(caseIndex).FS_STR_SoilNailFacingPermanent
 
-      grid.Item(BinaryResources.GetInt(80), rowIndex).Value = codeSet.S(caseIndex).UseSoilReinf_FS
-      grid.Item(BinaryResources.GetInt(81), rowIndex).Value = codeSet.S(caseIndex).FS_SteelStrip_Static
-      grid.Item(BinaryResources.GetInt(82), rowIndex).Value = codeSet.S(caseIndex).FS_SteelStrip_Eq
+      grid.Item(BinaryResources.GetInt(80), rowIndex).Value = codeSet.Cases(caseIndex).UseSoilReinf_FS
+      grid.Item(BinaryResources.GetInt(81), rowIndex).Value = codeSet.Cases(caseIndex).FS_SteelStrip_Static
+      grid.Item(BinaryResources.GetInt(82), rowIndex).Value = codeSet.Cases(caseIndex).FS_SteelStrip_Eq
 
-      grid.Item(BinaryResources.GetInt(256), rowIndex).Value = codeSet.S(caseIndex).FS_SteelGrid_Static
-      grid.Item(BinaryResources.GetInt(257), rowIndex).Value = codeSet.S(caseIndex).FS_SteelGrid_Eq
+      grid.Item(BinaryResources.GetInt(256), rowIndex).Value = codeSet.Cases(caseIndex).FS_SteelGrid_Static
+      grid.Item(BinaryResources.GetInt(257), rowIndex).Value = codeSet.Cases(caseIndex).FS_SteelGrid_Eq
 
-      grid.Item(BinaryResources.GetInt(37), rowIndex).Value = codeSet.S(caseIndex).FS_Geosynthetics_Static
-      grid.Item(BinaryResources.GetInt(39), rowIndex).Value = codeSet.S(caseIndex).FS_Geosynthetics_Eq
+      grid.Item(BinaryResources.GetInt(37), rowIndex).Value = codeSet.Cases(caseIndex).FS_Geosynthetics_Static
+      grid.Item(BinaryResources.GetInt(39), rowIndex).Value = codeSet.Cases(caseIndex).FS_Geosynthetics_Eq
 
-      If codeSet.S(caseIndex).DoNotUseNetWaterMethod Then
+      If codeSet.Cases(caseIndex).DoNotUseNetWaterMethod Then
          grid.Item(BinaryResources.GetInt(172), rowIndex).Value = 1
       Else
          grid.Item(BinaryResources.GetInt(172), rowIndex).Value = 0
       End If
 
-      grid.Item(BinaryResources.GetInt(258), rowIndex).Value = codeSet.S(caseIndex).F_Bearing
-      grid.Item(BinaryResources.GetInt(259), rowIndex).Value = codeSet.S(caseIndex).F_Sliding
-      grid.Item(BinaryResources.GetInt(260), rowIndex).Value = codeSet.S(caseIndex).F_LVfavor
-      grid.Item(BinaryResources.GetInt(173), rowIndex).Value = codeSet.S(caseIndex).F_LPfavor
+      grid.Item(BinaryResources.GetInt(258), rowIndex).Value = codeSet.Cases(caseIndex).F_Bearing
+      grid.Item(BinaryResources.GetInt(259), rowIndex).Value = codeSet.Cases(caseIndex).F_Sliding
+      grid.Item(BinaryResources.GetInt(260), rowIndex).Value = codeSet.Cases(caseIndex).F_LVfavor
+      grid.Item(BinaryResources.GetInt(173), rowIndex).Value = codeSet.Cases(caseIndex).F_LPfavor
 
-      If codeSet.S(caseIndex).UseSoilReinf_FS_GEO Then
+      If codeSet.Cases(caseIndex).UseSoilReinf_FS_GEO Then
          grid.Item(BinaryResources.GetInt(261), rowIndex).Value = 1
       Else
          grid.Item(BinaryResources.GetInt(261), rowIndex).Value = 0
       End If
 
-      grid.Item(BinaryResources.GetInt(174), rowIndex).Value = codeSet.S(caseIndex).FS_SoilReinforcementGeo
-      grid.Item(BinaryResources.GetInt(262), rowIndex).Value = codeSet.S(caseIndex).FS_SoilReinforcementGeo_EQ
+      grid.Item(BinaryResources.GetInt(174), rowIndex).Value = codeSet.Cases(caseIndex).FS_SoilReinforcementGeo
+      grid.Item(BinaryResources.GetInt(262), rowIndex).Value = codeSet.Cases(caseIndex).FS_SoilReinforcementGeo_EQ
 
-      grid.Item(BinaryResources.GetInt(54), rowIndex).Value = codeSet.S(caseIndex).F_BearingMSE
+      grid.Item(BinaryResources.GetInt(54), rowIndex).Value = codeSet.Cases(caseIndex).F_BearingMSE
    End Sub
    Private Sub UpdateDGRuserCodes(ByRef codes As List(Of SoilCodeSet), ByRef grid As DataGridView)
       Try
@@ -192,94 +192,94 @@ Partial Public Class FRM_SoilCodeSummary
          For row = 0 To lastRow
             grid.Rows.Add()
             grid.Item(0, row).Value = codes(row).Name
-            grid.Item(1, row).Value = codes(row).S(0).Name
+            grid.Item(1, row).Value = codes(row).Cases(0).Name
 
-            If codes(row).S(0).IsService Then
+            If codes(row).Cases(0).IsService Then
                grid.Item(BinaryResources.GetInt(3), row).Value = 1
             Else
                grid.Item(BinaryResources.GetInt(3), row).Value = 0
             End If
-            grid.Item(BinaryResources.GetInt(2), row).Value = codes(row).S(0).F_Fr
-            grid.Item(BinaryResources.GetInt(15), row).Value = codes(row).S(0).F_C
-            grid.Item(BinaryResources.GetInt(16), row).Value = codes(row).S(0).F_Su
-            grid.Item(BinaryResources.GetInt(17), row).Value = codes(row).S(0).F_Wall
-            grid.Item(BinaryResources.GetInt(18), row).Value = codes(row).S(0).F_LV
-            grid.Item(BinaryResources.GetInt(19), row).Value = codes(row).S(0).F_LP
-            grid.Item(BinaryResources.GetInt(20), row).Value = codes(row).S(0).F_ANCH_T
-            grid.Item(BinaryResources.GetInt(21), row).Value = codes(row).S(0).F_ANCH_P
-            grid.Item(BinaryResources.GetInt(22), row).Value = codes(row).S(0).F_EQ
-            grid.Item(BinaryResources.GetInt(23), row).Value = codes(row).S(0).F_gDSTAB
-            grid.Item(BinaryResources.GetInt(24), row).Value = codes(row).S(0).F_gSTAB
-            grid.Item(BinaryResources.GetInt(25), row).Value = codes(row).S(0).F_RES
-            grid.Item(BinaryResources.GetInt(26), row).Value = codes(row).S(0).F_DriveEarth
-            grid.Item(BinaryResources.GetInt(27), row).Value = codes(row).S(0).F_WaterDR
-            grid.Item(BinaryResources.GetInt(28), row).Value = codes(row).S(0).F_WaterRES
+            grid.Item(BinaryResources.GetInt(2), row).Value = codes(row).Cases(0).F_Fr
+            grid.Item(BinaryResources.GetInt(15), row).Value = codes(row).Cases(0).F_C
+            grid.Item(BinaryResources.GetInt(16), row).Value = codes(row).Cases(0).F_Su
+            grid.Item(BinaryResources.GetInt(17), row).Value = codes(row).Cases(0).F_Wall
+            grid.Item(BinaryResources.GetInt(18), row).Value = codes(row).Cases(0).F_LV
+            grid.Item(BinaryResources.GetInt(19), row).Value = codes(row).Cases(0).F_LP
+            grid.Item(BinaryResources.GetInt(20), row).Value = codes(row).Cases(0).F_ANCH_T
+            grid.Item(BinaryResources.GetInt(21), row).Value = codes(row).Cases(0).F_ANCH_P
+            grid.Item(BinaryResources.GetInt(22), row).Value = codes(row).Cases(0).F_EQ
+            grid.Item(BinaryResources.GetInt(23), row).Value = codes(row).Cases(0).F_gDSTAB
+            grid.Item(BinaryResources.GetInt(24), row).Value = codes(row).Cases(0).F_gSTAB
+            grid.Item(BinaryResources.GetInt(25), row).Value = codes(row).Cases(0).F_RES
+            grid.Item(BinaryResources.GetInt(26), row).Value = codes(row).Cases(0).F_DriveEarth
+            grid.Item(BinaryResources.GetInt(27), row).Value = codes(row).Cases(0).F_WaterDR
+            grid.Item(BinaryResources.GetInt(28), row).Value = codes(row).Cases(0).F_WaterRES
 
-            grid.Item(BinaryResources.GetInt(14), row).Value = codes(row).S(0).F_HYDgSTAB
-            grid.Item(BinaryResources.GetInt(66), row).Value = codes(row).S(0).F_HYDgDST
-            If codes(row).S(0).UseGlobalMultiplierInParatie Then
+            grid.Item(BinaryResources.GetInt(14), row).Value = codes(row).Cases(0).F_HYDgSTAB
+            grid.Item(BinaryResources.GetInt(66), row).Value = codes(row).Cases(0).F_HYDgDST
+            If codes(row).Cases(0).UseGlobalMultiplierInParatie Then
                grid.Item(BinaryResources.GetInt(42), row).Value = 1
             Else
                grid.Item(BinaryResources.GetInt(42), row).Value = 0
             End If
-            If codes(row).S(0).UseWallFS Then
+            If codes(row).Cases(0).UseWallFS Then
                grid.Item(BinaryResources.GetInt(67), row).Value = 1
             Else
                grid.Item(BinaryResources.GetInt(67), row).Value = 0
             End If
 
 
-            If codes(row).S(0).AllowFSgeoUSER Then
+            If codes(row).Cases(0).AllowFSgeoUSER Then
                grid.Item(BinaryResources.GetInt(68), row).Value = 0
             Else
                grid.Item(BinaryResources.GetInt(68), row).Value = 1
             End If
 
 
-            grid.Item(BinaryResources.GetInt(69), row).Value = codes(row).S(0).F_Qskin
-            grid.Item(BinaryResources.GetInt(70), row).Value = codes(row).S(0).F_QskinNails
+            grid.Item(BinaryResources.GetInt(69), row).Value = codes(row).Cases(0).F_Qskin
+            grid.Item(BinaryResources.GetInt(70), row).Value = codes(row).Cases(0).F_QskinNails
 
-            grid.Item(BinaryResources.GetInt(71), row).Value = codes(row).S(0).F_PL
-            grid.Item(BinaryResources.GetInt(72), row).Value = codes(row).S(0).F_FrNailM
-            grid.Item(BinaryResources.GetInt(73), row).Value = codes(row).S(0).F_CnailM
-            grid.Item(BinaryResources.GetInt(74), row).Value = codes(row).S(0).F_SuNailM
-            grid.Item(BinaryResources.GetInt(75), row).Value = codes(row).S(0).UseFS_STR_Nails
-            grid.Item(BinaryResources.GetInt(76), row).Value = codes(row).S(0).FS_STR_NAILS
-            grid.Item(BinaryResources.GetInt(43), row).Value = codes(row).S(0).DivideRatEnd
+            grid.Item(BinaryResources.GetInt(71), row).Value = codes(row).Cases(0).F_PL
+            grid.Item(BinaryResources.GetInt(72), row).Value = codes(row).Cases(0).F_FrNailM
+            grid.Item(BinaryResources.GetInt(73), row).Value = codes(row).Cases(0).F_CnailM
+            grid.Item(BinaryResources.GetInt(74), row).Value = codes(row).Cases(0).F_SuNailM
+            grid.Item(BinaryResources.GetInt(75), row).Value = codes(row).Cases(0).UseFS_STR_Nails
+            grid.Item(BinaryResources.GetInt(76), row).Value = codes(row).Cases(0).FS_STR_NAILS
+            grid.Item(BinaryResources.GetInt(43), row).Value = codes(row).Cases(0).DivideRatEnd
 
-            grid.Item(BinaryResources.GetInt(77), row).Value = codes(row).S(0).UseFS_STR_SoinNailFacing
-            grid.Item(BinaryResources.GetInt(78), row).Value = codes(row).S(0).FS_STR_SoilNailFacing
-            grid.Item(BinaryResources.GetInt(79), row).Value = codes(row).S(0).FS_STR_SoilNailFacingPermanent
+            grid.Item(BinaryResources.GetInt(77), row).Value = codes(row).Cases(0).UseFS_STR_SoinNailFacing
+            grid.Item(BinaryResources.GetInt(78), row).Value = codes(row).Cases(0).FS_STR_SoilNailFacing
+            grid.Item(BinaryResources.GetInt(79), row).Value = codes(row).Cases(0).FS_STR_SoilNailFacingPermanent
 
-            grid.Item(BinaryResources.GetInt(80), row).Value = codes(row).S(0).UseSoilReinf_FS
-            grid.Item(BinaryResources.GetInt(81), row).Value = codes(row).S(0).FS_SteelStrip_Static
-            grid.Item(BinaryResources.GetInt(82), row).Value = codes(row).S(0).FS_SteelStrip_Eq
+            grid.Item(BinaryResources.GetInt(80), row).Value = codes(row).Cases(0).UseSoilReinf_FS
+            grid.Item(BinaryResources.GetInt(81), row).Value = codes(row).Cases(0).FS_SteelStrip_Static
+            grid.Item(BinaryResources.GetInt(82), row).Value = codes(row).Cases(0).FS_SteelStrip_Eq
 
-            grid.Item(BinaryResources.GetInt(256), row).Value = codes(row).S(0).FS_SteelGrid_Static
-            grid.Item(BinaryResources.GetInt(257), row).Value = codes(row).S(0).FS_SteelGrid_Eq
+            grid.Item(BinaryResources.GetInt(256), row).Value = codes(row).Cases(0).FS_SteelGrid_Static
+            grid.Item(BinaryResources.GetInt(257), row).Value = codes(row).Cases(0).FS_SteelGrid_Eq
 
-            grid.Item(BinaryResources.GetInt(37), row).Value = codes(row).S(0).FS_Geosynthetics_Static
-            grid.Item(BinaryResources.GetInt(39), row).Value = codes(row).S(0).FS_Geosynthetics_Eq
+            grid.Item(BinaryResources.GetInt(37), row).Value = codes(row).Cases(0).FS_Geosynthetics_Static
+            grid.Item(BinaryResources.GetInt(39), row).Value = codes(row).Cases(0).FS_Geosynthetics_Eq
 
-            If codes(row).S(0).DoNotUseNetWaterMethod Then
+            If codes(row).Cases(0).DoNotUseNetWaterMethod Then
                grid.Item(BinaryResources.GetInt(172), row).Value = 1
             Else
                grid.Item(BinaryResources.GetInt(172), row).Value = 0
             End If
-            grid.Item(BinaryResources.GetInt(258), row).Value = codes(row).S(0).F_Bearing
-            grid.Item(BinaryResources.GetInt(259), row).Value = codes(row).S(0).F_Sliding
-            grid.Item(BinaryResources.GetInt(260), row).Value = codes(row).S(0).F_LVfavor
-            grid.Item(BinaryResources.GetInt(173), row).Value = codes(row).S(0).F_LPfavor
-            If codes(row).S(0).UseSoilReinf_FS_GEO Then
+            grid.Item(BinaryResources.GetInt(258), row).Value = codes(row).Cases(0).F_Bearing
+            grid.Item(BinaryResources.GetInt(259), row).Value = codes(row).Cases(0).F_Sliding
+            grid.Item(BinaryResources.GetInt(260), row).Value = codes(row).Cases(0).F_LVfavor
+            grid.Item(BinaryResources.GetInt(173), row).Value = codes(row).Cases(0).F_LPfavor
+            If codes(row).Cases(0).UseSoilReinf_FS_GEO Then
                grid.Item(BinaryResources.GetInt(261), row).Value = 1
             Else
                grid.Item(BinaryResources.GetInt(261), row).Value = 0
             End If
 
-            grid.Item(BinaryResources.GetInt(174), row).Value = codes(row).S(0).FS_SoilReinforcementGeo
-            grid.Item(BinaryResources.GetInt(262), row).Value = codes(row).S(0).FS_SoilReinforcementGeo_EQ
+            grid.Item(BinaryResources.GetInt(174), row).Value = codes(row).Cases(0).FS_SoilReinforcementGeo
+            grid.Item(BinaryResources.GetInt(262), row).Value = codes(row).Cases(0).FS_SoilReinforcementGeo_EQ
 
-            grid.Item(BinaryResources.GetInt(54), row).Value = codes(row).S(0).F_BearingMSE
+            grid.Item(BinaryResources.GetInt(54), row).Value = codes(row).Cases(0).F_BearingMSE
 
          Next
 
@@ -443,14 +443,14 @@ Partial Public Class FRM_SoilCodeSummary
                   Else
                      If _codeIndexes(k) >= -1 Then
                         soma = SoilCodeDefaults.Columns(0).Name
-                        soma2 = SoilCodeDefaults.Columns(0).S(0).Name
+                        soma2 = SoilCodeDefaults.Columns(0).Cases(0).Name
                         If _codeIndexes(k) >= 0 Then
                            soma = SoilCodeDefaults.Columns(_codeIndexes(k)).Name
-                           soma2 = SoilCodeDefaults.Columns(_codeIndexes(k)).S(_caseIndexes(k)).Name
+                           soma2 = SoilCodeDefaults.Columns(_codeIndexes(k)).Cases(_caseIndexes(k)).Name
                         End If
                      Else
                         soma = "NO codes selected"
-                        soma2 = SoilCodeDefaults.Columns(0).S(0).Name
+                        soma2 = SoilCodeDefaults.Columns(0).Cases(0).Name
                         _codeIndexes(k) = -1
                         _caseIndexes(k) = -1
                      End If

@@ -24,94 +24,94 @@ Partial Public Class FRM_SoilCodeSummary
                     SPHeap(i) = New SoilCodeDefaults.SoilCodeSet(0)
                 End If
                 SPHeap(i).Name = SummaryGrid(0, i).Value
-                SPHeap(i).S(0).Name = SummaryGrid(1, i).Value
+                SPHeap(i).Cases(0).Name = SummaryGrid(1, i).Value
 
                 If SummaryGrid(2, i).Value = 1 Then
-                    SPHeap(i).S(0).IsService = True
+                    SPHeap(i).Cases(0).IsService = True
                 Else
-                    SPHeap(i).S(0).IsService = False
+                    SPHeap(i).Cases(0).IsService = False
                 End If
 
-                SPHeap(i).S(0).F_Fr = SummaryGrid(3, i).Value
-                SPHeap(i).S(0).F_C = SummaryGrid(4, i).Value
-                SPHeap(i).S(0).F_Su = SummaryGrid(5, i).Value
-                SPHeap(i).S(0).F_Wall = SummaryGrid(BinaryResources.GetInt(17), i).Value
-                SPHeap(i).S(0).F_LV = SummaryGrid(BinaryResources.GetInt(18), i).Value
-                SPHeap(i).S(0).F_LP = SummaryGrid(BinaryResources.GetInt(19), i).Value
-                SPHeap(i).S(0).F_ANCH_T = SummaryGrid(BinaryResources.GetInt(20), i).Value
-                SPHeap(i).S(0).F_ANCH_P = SummaryGrid(BinaryResources.GetInt(21), i).Value
-                SPHeap(i).S(0).F_EQ = SummaryGrid(BinaryResources.GetInt(22), i).Value
-                SPHeap(i).S(0).F_gDSTAB = SummaryGrid(BinaryResources.GetInt(23), i).Value
-                SPHeap(i).S(0).F_gSTAB = SummaryGrid(BinaryResources.GetInt(24), i).Value
-                SPHeap(i).S(0).F_RES = SummaryGrid(BinaryResources.GetInt(25), i).Value
-                SPHeap(i).S(0).F_DriveEarth = SummaryGrid(BinaryResources.GetInt(26), i).Value
-                SPHeap(i).S(0).F_WaterDR = SummaryGrid(BinaryResources.GetInt(27), i).Value
-                SPHeap(i).S(0).F_WaterRES = SummaryGrid(BinaryResources.GetInt(28), i).Value
-                SPHeap(i).S(0).F_HYDgSTAB = SummaryGrid(BinaryResources.GetInt(14), i).Value
+                SPHeap(i).Cases(0).F_Fr = SummaryGrid(3, i).Value
+                SPHeap(i).Cases(0).F_C = SummaryGrid(4, i).Value
+                SPHeap(i).Cases(0).F_Su = SummaryGrid(5, i).Value
+                SPHeap(i).Cases(0).F_Wall = SummaryGrid(BinaryResources.GetInt(17), i).Value
+                SPHeap(i).Cases(0).F_LV = SummaryGrid(BinaryResources.GetInt(18), i).Value
+                SPHeap(i).Cases(0).F_LP = SummaryGrid(BinaryResources.GetInt(19), i).Value
+                SPHeap(i).Cases(0).F_ANCH_T = SummaryGrid(BinaryResources.GetInt(20), i).Value
+                SPHeap(i).Cases(0).F_ANCH_P = SummaryGrid(BinaryResources.GetInt(21), i).Value
+                SPHeap(i).Cases(0).F_EQ = SummaryGrid(BinaryResources.GetInt(22), i).Value
+                SPHeap(i).Cases(0).F_gDSTAB = SummaryGrid(BinaryResources.GetInt(23), i).Value
+                SPHeap(i).Cases(0).F_gSTAB = SummaryGrid(BinaryResources.GetInt(24), i).Value
+                SPHeap(i).Cases(0).F_RES = SummaryGrid(BinaryResources.GetInt(25), i).Value
+                SPHeap(i).Cases(0).F_DriveEarth = SummaryGrid(BinaryResources.GetInt(26), i).Value
+                SPHeap(i).Cases(0).F_WaterDR = SummaryGrid(BinaryResources.GetInt(27), i).Value
+                SPHeap(i).Cases(0).F_WaterRES = SummaryGrid(BinaryResources.GetInt(28), i).Value
+                SPHeap(i).Cases(0).F_HYDgSTAB = SummaryGrid(BinaryResources.GetInt(14), i).Value
 
-                SPHeap(i).S(0).F_HYDgDST = SummaryGrid(BinaryResources.GetInt(66), i).Value
+                SPHeap(i).Cases(0).F_HYDgDST = SummaryGrid(BinaryResources.GetInt(66), i).Value
 
                 If SummaryGrid(BinaryResources.GetInt(42), i).Value.ToString = "" Then
-                    SPHeap(i).S(0).UseGlobalMultiplierInParatie = True
+                    SPHeap(i).Cases(0).UseGlobalMultiplierInParatie = True
                 Else
-                    SPHeap(i).S(0).UseGlobalMultiplierInParatie = False
+                    SPHeap(i).Cases(0).UseGlobalMultiplierInParatie = False
                 End If
                 'UseWallFS
                 If SummaryGrid(BinaryResources.GetInt(67), i).Value.ToString = "" Then
-                    SPHeap(i).S(0).UseWallFS = True
+                    SPHeap(i).Cases(0).UseWallFS = True
                 Else
-                    SPHeap(i).S(0).UseWallFS = False
+                    SPHeap(i).Cases(0).UseWallFS = False
                 End If
                 'UseAllowFSgeoUSER
                 If SummaryGrid(BinaryResources.GetInt(68), i).Value.ToString = "ԼՐԱՑՈՒՑԻՉ" Then
-                    SPHeap(i).S(0).AllowFSgeoUSER = True
+                    SPHeap(i).Cases(0).AllowFSgeoUSER = True
                 Else
-                    SPHeap(i).S(0).AllowFSgeoUSER = False
+                    SPHeap(i).Cases(0).AllowFSgeoUSER = False
                 End If
-                SPHeap(i).S(0).F_Qskin = SummaryGrid(BinaryResources.GetInt(69), i).Value
-                SPHeap(i).S(0).F_QskinNails = SummaryGrid(BinaryResources.GetInt(70), i).Value
+                SPHeap(i).Cases(0).F_Qskin = SummaryGrid(BinaryResources.GetInt(69), i).Value
+                SPHeap(i).Cases(0).F_QskinNails = SummaryGrid(BinaryResources.GetInt(70), i).Value
 
-                SPHeap(i).S(0).F_PL = SummaryGrid(BinaryResources.GetInt(71), i).Value
+                SPHeap(i).Cases(0).F_PL = SummaryGrid(BinaryResources.GetInt(71), i).Value
 
-                SPHeap(i).S(0).F_FrNailM = SummaryGrid(BinaryResources.GetInt(72), i).Value
-                SPHeap(i).S(0).F_CnailM = SummaryGrid(BinaryResources.GetInt(73), i).Value
-                SPHeap(i).S(0).F_SuNailM = SummaryGrid(BinaryResources.GetInt(74), i).Value
-                SPHeap(i).S(0).UseFS_STR_Nails = SummaryGrid(BinaryResources.GetInt(75), i).Value
-                SPHeap(i).S(0).FS_STR_NAILS = SummaryGrid(BinaryResources.GetInt(76), i).Value
+                SPHeap(i).Cases(0).F_FrNailM = SummaryGrid(BinaryResources.GetInt(72), i).Value
+                SPHeap(i).Cases(0).F_CnailM = SummaryGrid(BinaryResources.GetInt(73), i).Value
+                SPHeap(i).Cases(0).F_SuNailM = SummaryGrid(BinaryResources.GetInt(74), i).Value
+                SPHeap(i).Cases(0).UseFS_STR_Nails = SummaryGrid(BinaryResources.GetInt(75), i).Value
+                SPHeap(i).Cases(0).FS_STR_NAILS = SummaryGrid(BinaryResources.GetInt(76), i).Value
 
-                SPHeap(i).S(0).DivideRatEnd = SummaryGrid(BinaryResources.GetInt(43), i).Value
+                SPHeap(i).Cases(0).DivideRatEnd = SummaryGrid(BinaryResources.GetInt(43), i).Value
 
-                SPHeap(i).S(0).UseFS_STR_SoinNailFacing = SummaryGrid(BinaryResources.GetInt(77), i).Value
-                SPHeap(i).S(0).FS_STR_SoilNailFacing = SummaryGrid(BinaryResources.GetInt(78), i).Value
-                SPHeap(i).S(0).FS_STR_SoilNailFacingPermanent = SummaryGrid(BinaryResources.GetInt(79), i).Value
-                SPHeap(i).S(0).UseSoilReinf_FS = SummaryGrid(BinaryResources.GetInt(80), i).Value
-                SPHeap(i).S(0).FS_SteelStrip_Static = SummaryGrid(BinaryResources.GetInt(81), i).Value
-                SPHeap(i).S(0).FS_SteelStrip_Eq = SummaryGrid(BinaryResources.GetInt(82), i).Value
-                SPHeap(i).S(0).FS_SteelGrid_Static = SummaryGrid(BinaryResources.GetInt(256), i).Value
-                SPHeap(i).S(0).FS_SteelGrid_Eq = SummaryGrid(BinaryResources.GetInt(257), i).Value
-                SPHeap(i).S(0).FS_Geosynthetics_Static = SummaryGrid(BinaryResources.GetInt(37), i).Value
-                SPHeap(i).S(0).FS_Geosynthetics_Eq = SummaryGrid(BinaryResources.GetInt(39), i).Value
+                SPHeap(i).Cases(0).UseFS_STR_SoinNailFacing = SummaryGrid(BinaryResources.GetInt(77), i).Value
+                SPHeap(i).Cases(0).FS_STR_SoilNailFacing = SummaryGrid(BinaryResources.GetInt(78), i).Value
+                SPHeap(i).Cases(0).FS_STR_SoilNailFacingPermanent = SummaryGrid(BinaryResources.GetInt(79), i).Value
+                SPHeap(i).Cases(0).UseSoilReinf_FS = SummaryGrid(BinaryResources.GetInt(80), i).Value
+                SPHeap(i).Cases(0).FS_SteelStrip_Static = SummaryGrid(BinaryResources.GetInt(81), i).Value
+                SPHeap(i).Cases(0).FS_SteelStrip_Eq = SummaryGrid(BinaryResources.GetInt(82), i).Value
+                SPHeap(i).Cases(0).FS_SteelGrid_Static = SummaryGrid(BinaryResources.GetInt(256), i).Value
+                SPHeap(i).Cases(0).FS_SteelGrid_Eq = SummaryGrid(BinaryResources.GetInt(257), i).Value
+                SPHeap(i).Cases(0).FS_Geosynthetics_Static = SummaryGrid(BinaryResources.GetInt(37), i).Value
+                SPHeap(i).Cases(0).FS_Geosynthetics_Eq = SummaryGrid(BinaryResources.GetInt(39), i).Value
 
                 If SummaryGrid(BinaryResources.GetInt(172), i).Value.ToString = "ԼՐԱՑՈՒՑԻՉ" Then
-                    SPHeap(i).S(0).DoNotUseNetWaterMethod = False
+                    SPHeap(i).Cases(0).DoNotUseNetWaterMethod = False
                 Else
-                    SPHeap(i).S(0).DoNotUseNetWaterMethod = True
+                    SPHeap(i).Cases(0).DoNotUseNetWaterMethod = True
                 End If
 
 
-                SPHeap(i).S(0).F_Bearing = SummaryGrid(BinaryResources.GetInt(258), i).Value
-                SPHeap(i).S(0).F_Sliding = SummaryGrid(BinaryResources.GetInt(259), i).Value
-                SPHeap(i).S(0).F_LVfavor = SummaryGrid(BinaryResources.GetInt(260), i).Value
-                SPHeap(i).S(0).F_LPfavor = SummaryGrid(BinaryResources.GetInt(173), i).Value
+                SPHeap(i).Cases(0).F_Bearing = SummaryGrid(BinaryResources.GetInt(258), i).Value
+                SPHeap(i).Cases(0).F_Sliding = SummaryGrid(BinaryResources.GetInt(259), i).Value
+                SPHeap(i).Cases(0).F_LVfavor = SummaryGrid(BinaryResources.GetInt(260), i).Value
+                SPHeap(i).Cases(0).F_LPfavor = SummaryGrid(BinaryResources.GetInt(173), i).Value
                 If SummaryGrid(BinaryResources.GetInt(261), i).Value = "ԼՐԱՑՈՒՑԻՉ" Then
-                    SPHeap(i).S(0).UseSoilReinf_FS_GEO = False
+                    SPHeap(i).Cases(0).UseSoilReinf_FS_GEO = False
                 Else
-                    SPHeap(i).S(0).UseSoilReinf_FS_GEO = True
+                    SPHeap(i).Cases(0).UseSoilReinf_FS_GEO = True
                 End If
-                SPHeap(i).S(0).FS_SoilReinforcementGeo = SummaryGrid(BinaryResources.GetInt(174), i).Value
-                SPHeap(i).S(0).FS_SoilReinforcementGeo_EQ = SummaryGrid(BinaryResources.GetInt(262), i).Value
+                SPHeap(i).Cases(0).FS_SoilReinforcementGeo = SummaryGrid(BinaryResources.GetInt(174), i).Value
+                SPHeap(i).Cases(0).FS_SoilReinforcementGeo_EQ = SummaryGrid(BinaryResources.GetInt(262), i).Value
 
-                SPHeap(i).S(0).F_BearingMSE = SummaryGrid(BinaryResources.GetInt(54), i).Value
+                SPHeap(i).Cases(0).F_BearingMSE = SummaryGrid(BinaryResources.GetInt(54), i).Value
             Next
 
 
@@ -127,90 +127,90 @@ Partial Public Class FRM_SoilCodeSummary
                 SPHeap = New SoilCodeDefaults.SoilCodeSet(0)
             End If
             SPHeap.Name = SummaryGrid(0, i).Value
-            SPHeap.S(0).Name = SummaryGrid(1, i).Value
+            SPHeap.Cases(0).Name = SummaryGrid(1, i).Value
 
             If SummaryGrid(2, i).Value = 1 Then
-                SPHeap.S(0).IsService = True
+                SPHeap.Cases(0).IsService = True
             Else
-                SPHeap.S(0).IsService = False
+                SPHeap.Cases(0).IsService = False
             End If
 
-            SPHeap.S(0).F_Fr = SummaryGrid(3, i).Value
-            SPHeap.S(0).F_C = SummaryGrid(4, i).Value
-            SPHeap.S(0).F_Su = SummaryGrid(5, i).Value
-            SPHeap.S(0).F_Wall = SummaryGrid(BinaryResources.GetInt(17), i).Value
-            SPHeap.S(0).F_LV = SummaryGrid(BinaryResources.GetInt(18), i).Value
-            SPHeap.S(0).F_LP = SummaryGrid(BinaryResources.GetInt(19), i).Value
-            SPHeap.S(0).F_ANCH_T = SummaryGrid(BinaryResources.GetInt(20), i).Value
-            SPHeap.S(0).F_ANCH_P = SummaryGrid(BinaryResources.GetInt(21), i).Value
-            SPHeap.S(0).F_EQ = SummaryGrid(BinaryResources.GetInt(22), i).Value
-            SPHeap.S(0).F_gDSTAB = SummaryGrid(BinaryResources.GetInt(23), i).Value
-            SPHeap.S(0).F_gSTAB = SummaryGrid(BinaryResources.GetInt(24), i).Value
-            SPHeap.S(0).F_RES = SummaryGrid(BinaryResources.GetInt(25), i).Value
-            SPHeap.S(0).F_DriveEarth = SummaryGrid(BinaryResources.GetInt(26), i).Value
-            SPHeap.S(0).F_WaterDR = SummaryGrid(BinaryResources.GetInt(27), i).Value
-            SPHeap.S(0).F_WaterRES = SummaryGrid(BinaryResources.GetInt(28), i).Value
-            SPHeap.S(0).F_HYDgSTAB = SummaryGrid(BinaryResources.GetInt(14), i).Value
+            SPHeap.Cases(0).F_Fr = SummaryGrid(3, i).Value
+            SPHeap.Cases(0).F_C = SummaryGrid(4, i).Value
+            SPHeap.Cases(0).F_Su = SummaryGrid(5, i).Value
+            SPHeap.Cases(0).F_Wall = SummaryGrid(BinaryResources.GetInt(17), i).Value
+            SPHeap.Cases(0).F_LV = SummaryGrid(BinaryResources.GetInt(18), i).Value
+            SPHeap.Cases(0).F_LP = SummaryGrid(BinaryResources.GetInt(19), i).Value
+            SPHeap.Cases(0).F_ANCH_T = SummaryGrid(BinaryResources.GetInt(20), i).Value
+            SPHeap.Cases(0).F_ANCH_P = SummaryGrid(BinaryResources.GetInt(21), i).Value
+            SPHeap.Cases(0).F_EQ = SummaryGrid(BinaryResources.GetInt(22), i).Value
+            SPHeap.Cases(0).F_gDSTAB = SummaryGrid(BinaryResources.GetInt(23), i).Value
+            SPHeap.Cases(0).F_gSTAB = SummaryGrid(BinaryResources.GetInt(24), i).Value
+            SPHeap.Cases(0).F_RES = SummaryGrid(BinaryResources.GetInt(25), i).Value
+            SPHeap.Cases(0).F_DriveEarth = SummaryGrid(BinaryResources.GetInt(26), i).Value
+            SPHeap.Cases(0).F_WaterDR = SummaryGrid(BinaryResources.GetInt(27), i).Value
+            SPHeap.Cases(0).F_WaterRES = SummaryGrid(BinaryResources.GetInt(28), i).Value
+            SPHeap.Cases(0).F_HYDgSTAB = SummaryGrid(BinaryResources.GetInt(14), i).Value
 
-            SPHeap.S(0).F_HYDgDST = SummaryGrid(BinaryResources.GetInt(66), i).Value
+            SPHeap.Cases(0).F_HYDgDST = SummaryGrid(BinaryResources.GetInt(66), i).Value
 
             If SummaryGrid(BinaryResources.GetInt(42), i).Value.ToString = "НЕ УЧИТЫВАТЬ" Then
-                SPHeap.S(0).UseGlobalMultiplierInParatie = True
+                SPHeap.Cases(0).UseGlobalMultiplierInParatie = True
             Else
-                SPHeap.S(0).UseGlobalMultiplierInParatie = False
+                SPHeap.Cases(0).UseGlobalMultiplierInParatie = False
             End If
             'UseWallFS
             If SummaryGrid(BinaryResources.GetInt(67), i).Value.ToString = "НЕ УЧИТЫВАТЬ" Then
-                SPHeap.S(0).UseWallFS = True
+                SPHeap.Cases(0).UseWallFS = True
             Else
-                SPHeap.S(0).UseWallFS = False
+                SPHeap.Cases(0).UseWallFS = False
             End If
             'UseAllowFSgeoUSER
             If SummaryGrid(BinaryResources.GetInt(68), i).Value.ToString = "НЕ УЧИТЫВАТЬ" Then
-                SPHeap.S(0).AllowFSgeoUSER = True
+                SPHeap.Cases(0).AllowFSgeoUSER = True
             Else
-                SPHeap.S(0).AllowFSgeoUSER = False
+                SPHeap.Cases(0).AllowFSgeoUSER = False
             End If
-            SPHeap.S(0).F_Qskin = SummaryGrid(BinaryResources.GetInt(69), i).Value
-            SPHeap.S(0).F_QskinNails = SummaryGrid(BinaryResources.GetInt(70), i).Value
+            SPHeap.Cases(0).F_Qskin = SummaryGrid(BinaryResources.GetInt(69), i).Value
+            SPHeap.Cases(0).F_QskinNails = SummaryGrid(BinaryResources.GetInt(70), i).Value
 
-            SPHeap.S(0).F_PL = SummaryGrid(BinaryResources.GetInt(71), i).Value
+            SPHeap.Cases(0).F_PL = SummaryGrid(BinaryResources.GetInt(71), i).Value
 
-            SPHeap.S(0).F_FrNailM = SummaryGrid(BinaryResources.GetInt(72), i).Value
-            SPHeap.S(0).F_CnailM = SummaryGrid(BinaryResources.GetInt(73), i).Value
-            SPHeap.S(0).F_SuNailM = SummaryGrid(BinaryResources.GetInt(74), i).Value
-            SPHeap.S(0).UseFS_STR_Nails = SummaryGrid(BinaryResources.GetInt(75), i).Value
-            SPHeap.S(0).FS_STR_NAILS = SummaryGrid(BinaryResources.GetInt(76), i).Value
+            SPHeap.Cases(0).F_FrNailM = SummaryGrid(BinaryResources.GetInt(72), i).Value
+            SPHeap.Cases(0).F_CnailM = SummaryGrid(BinaryResources.GetInt(73), i).Value
+            SPHeap.Cases(0).F_SuNailM = SummaryGrid(BinaryResources.GetInt(74), i).Value
+            SPHeap.Cases(0).UseFS_STR_Nails = SummaryGrid(BinaryResources.GetInt(75), i).Value
+            SPHeap.Cases(0).FS_STR_NAILS = SummaryGrid(BinaryResources.GetInt(76), i).Value
 
-            SPHeap.S(0).DivideRatEnd = SummaryGrid(BinaryResources.GetInt(43), i).Value
+            SPHeap.Cases(0).DivideRatEnd = SummaryGrid(BinaryResources.GetInt(43), i).Value
 
-            SPHeap.S(0).UseFS_STR_SoinNailFacing = SummaryGrid(BinaryResources.GetInt(77), i).Value
-            SPHeap.S(0).FS_STR_SoilNailFacing = SummaryGrid(BinaryResources.GetInt(78), i).Value
-            SPHeap.S(0).FS_STR_SoilNailFacingPermanent = SummaryGrid(BinaryResources.GetInt(79), i).Value
-            SPHeap.S(0).UseSoilReinf_FS = SummaryGrid(BinaryResources.GetInt(80), i).Value
-            SPHeap.S(0).FS_SteelStrip_Static = SummaryGrid(BinaryResources.GetInt(81), i).Value
-            SPHeap.S(0).FS_SteelStrip_Eq = SummaryGrid(BinaryResources.GetInt(82), i).Value
-            SPHeap.S(0).FS_SteelGrid_Static = SummaryGrid(BinaryResources.GetInt(256), i).Value
-            SPHeap.S(0).FS_SteelGrid_Eq = SummaryGrid(BinaryResources.GetInt(257), i).Value
-            SPHeap.S(0).FS_Geosynthetics_Static = SummaryGrid(BinaryResources.GetInt(37), i).Value
-            SPHeap.S(0).FS_Geosynthetics_Eq = SummaryGrid(BinaryResources.GetInt(39), i).Value
+            SPHeap.Cases(0).UseFS_STR_SoinNailFacing = SummaryGrid(BinaryResources.GetInt(77), i).Value
+            SPHeap.Cases(0).FS_STR_SoilNailFacing = SummaryGrid(BinaryResources.GetInt(78), i).Value
+            SPHeap.Cases(0).FS_STR_SoilNailFacingPermanent = SummaryGrid(BinaryResources.GetInt(79), i).Value
+            SPHeap.Cases(0).UseSoilReinf_FS = SummaryGrid(BinaryResources.GetInt(80), i).Value
+            SPHeap.Cases(0).FS_SteelStrip_Static = SummaryGrid(BinaryResources.GetInt(81), i).Value
+            SPHeap.Cases(0).FS_SteelStrip_Eq = SummaryGrid(BinaryResources.GetInt(82), i).Value
+            SPHeap.Cases(0).FS_SteelGrid_Static = SummaryGrid(BinaryResources.GetInt(256), i).Value
+            SPHeap.Cases(0).FS_SteelGrid_Eq = SummaryGrid(BinaryResources.GetInt(257), i).Value
+            SPHeap.Cases(0).FS_Geosynthetics_Static = SummaryGrid(BinaryResources.GetInt(37), i).Value
+            SPHeap.Cases(0).FS_Geosynthetics_Eq = SummaryGrid(BinaryResources.GetInt(39), i).Value
             If SummaryGrid(BinaryResources.GetInt(172), i).Value.ToString = "НЕ УЧИТЫВАТЬ" Then
-                SPHeap.S(0).DoNotUseNetWaterMethod = False
+                SPHeap.Cases(0).DoNotUseNetWaterMethod = False
             Else
-                SPHeap.S(0).DoNotUseNetWaterMethod = True
+                SPHeap.Cases(0).DoNotUseNetWaterMethod = True
             End If
-            SPHeap.S(0).F_Bearing = SummaryGrid(BinaryResources.GetInt(258), i).Value
-            SPHeap.S(0).F_Sliding = SummaryGrid(BinaryResources.GetInt(259), i).Value
-            SPHeap.S(0).F_LVfavor = SummaryGrid(BinaryResources.GetInt(260), i).Value
-            SPHeap.S(0).F_LPfavor = SummaryGrid(BinaryResources.GetInt(173), i).Value
+            SPHeap.Cases(0).F_Bearing = SummaryGrid(BinaryResources.GetInt(258), i).Value
+            SPHeap.Cases(0).F_Sliding = SummaryGrid(BinaryResources.GetInt(259), i).Value
+            SPHeap.Cases(0).F_LVfavor = SummaryGrid(BinaryResources.GetInt(260), i).Value
+            SPHeap.Cases(0).F_LPfavor = SummaryGrid(BinaryResources.GetInt(173), i).Value
             If SummaryGrid(BinaryResources.GetInt(261), i).Value = "НЕ УЧИТЫВАТЬ" Then
-                SPHeap.S(0).UseSoilReinf_FS_GEO = False
+                SPHeap.Cases(0).UseSoilReinf_FS_GEO = False
             Else
-                SPHeap.S(0).UseSoilReinf_FS_GEO = True
+                SPHeap.Cases(0).UseSoilReinf_FS_GEO = True
             End If
-            SPHeap.S(0).FS_SoilReinforcementGeo = SummaryGrid(BinaryResources.GetInt(174), i).Value
-            SPHeap.S(0).FS_SoilReinforcementGeo_EQ = SummaryGrid(BinaryResources.GetInt(262), i).Value
-            SPHeap.S(0).F_BearingMSE = SummaryGrid(BinaryResources.GetInt(54), i).Value
+            SPHeap.Cases(0).FS_SoilReinforcementGeo = SummaryGrid(BinaryResources.GetInt(174), i).Value
+            SPHeap.Cases(0).FS_SoilReinforcementGeo_EQ = SummaryGrid(BinaryResources.GetInt(262), i).Value
+            SPHeap.Cases(0).F_BearingMSE = SummaryGrid(BinaryResources.GetInt(54), i).Value
 
         Catch ex As Exception
 
@@ -283,7 +283,7 @@ Partial Public Class FRM_SoilCodeSummary
             Dim ColCount As Integer = UserColl.Count - 1
             Me.CodeTypeColumn.Items.Clear()
             For TCi = 0 To ColCount
-                Me.CodeTypeColumn.Items.Add(TCi & ". " & UserColl(TCi).Name & " ::::: " & UserColl(TCi).S(0).Name)
+                Me.CodeTypeColumn.Items.Add(TCi & ". " & UserColl(TCi).Name & " ::::: " & UserColl(TCi).Cases(0).Name)
             Next
 
         Catch ex As Exception

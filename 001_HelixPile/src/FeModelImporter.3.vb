@@ -84,20 +84,20 @@ Partial Friend Class FeModelImporter
         Dim IRC As Double
         If helical.HasExternalRC Then
             Dim concreteE As Double = CountryLookup.Concrete(helical.ConcreteSection.ConcMatIndex).E
-            ERC = (concreteE / helical.ElasticModulus) * 1000 * (helical.ConcreteSection.A)
-            IRC = (concreteE / helical.ElasticModulus) * 1000 * ((helical.ConcreteSection.H) ^ 4) / 64
+            ERC = (concreteE / helical.ElasticModulus) * 1000 * (helical.ConcreteSection.Area)
+            IRC = (concreteE / helical.ElasticModulus) * 1000 * ((helical.ConcreteSection.Height) ^ 4) / 64
             sections.Add(New ElasticSection)
             GBHgeo = (helical.CrossSectionArea + helical.ExternalPipe.A) * lengthPow2 * CountryLookup.Steel(0).g + ERC * lengthPow2 * CountryLookup.Concrete(0).g
             GBHgeo = GBHgeo / (CountryLookup.Project3D.DesignSections(0).Water().g * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
-            sections(sections.Count - 1).inputElastic(sections.Count, (ERC + helical.CrossSectionArea) * lengthPow2, helical.ElasticModulus * eFactor, (IRC + helical.MomentOfInertia) * lengthPow4, (IRC + helical.MomentOfInertia) * lengthPow4, GBHgeo, helical.ConcreteSection.H * lengthUnit, helical.ConcreteSection.H * lengthUnit)
-            beamGraphics.Add(New Gr3D_Circle(helical.ConcreteSection.H * lengthUnit, 0, Drawing.Color.LightGray))
+            sections(sections.Count - 1).inputElastic(sections.Count, (ERC + helical.CrossSectionArea) * lengthPow2, helical.ElasticModulus * eFactor, (IRC + helical.MomentOfInertia) * lengthPow4, (IRC + helical.MomentOfInertia) * lengthPow4, GBHgeo, helical.ConcreteSection.Height * lengthUnit, helical.ConcreteSection.Height * lengthUnit)
+            beamGraphics.Add(New Gr3D_Circle(helical.ConcreteSection.Height * lengthUnit, 0, Drawing.Color.LightGray))
             'SET RC ONLY
             If pile.LrcONLY > 0 Then
                 sections.Add(New ElasticSection)
                 GBHgeo = ERC * lengthPow2 * CountryLookup.Concrete(0).g
                 GBHgeo = GBHgeo / (CountryLookup.Project3D.DesignSections(0).Water().g * CountryLookup.Project3D.DesignSections(0).ProjectInfo.v)
-                sections(sections.Count - 1).inputElastic(sections.Count, (ERC) * lengthPow2, helical.ElasticModulus * eFactor, (IRC) * lengthPow4, (IRC) * lengthPow4, GBHgeo, helical.ConcreteSection.H * lengthUnit, helical.ConcreteSection.H * lengthUnit)
-                beamGraphics.Add(New Gr3D_Circle(helical.ConcreteSection.H * lengthUnit, 0, Drawing.Color.LightGray))
+                sections(sections.Count - 1).inputElastic(sections.Count, (ERC) * lengthPow2, helical.ElasticModulus * eFactor, (IRC) * lengthPow4, (IRC) * lengthPow4, GBHgeo, helical.ConcreteSection.Height * lengthUnit, helical.ConcreteSection.Height * lengthUnit)
+                beamGraphics.Add(New Gr3D_Circle(helical.ConcreteSection.Height * lengthUnit, 0, Drawing.Color.LightGray))
             End If
         End If
         '-----------CREATE LIST OF HELICAL LENGTHS----------

@@ -314,7 +314,7 @@ Partial Module FlowBoundaryHelpers
             Return 0
         End If
         ' Bottom face of the slab: Elevation 10, H 0.6 and Geometry.x 1 give 9.7.
-        Dim ElFindingPlug As Double = CurSlab.Elevation - (myFemModel.Slabs(CurSlab.Index).H * myPitModel.Geometry.x / 2)
+        Dim ElFindingPlug As Double = CurSlab.Elevation - (myFemModel.Slabs(CurSlab.Index).Height * myPitModel.Geometry.x / 2)
         ' The cosine is positive only while |Angle| < 45, repeating every 180. That case takes the
         ' fm side (LeftSurface, b.o); otherwise the fn side (RightSurface, b.p) is tried.
         Dim AngleCOS As Double = Math.Cos(CurSlab.Angle * Math.PI / 90)

@@ -225,7 +225,7 @@ Partial Friend Class FootingDesignForm
     End Sub
     Private Sub BTN_REGEN_REINF_Click(sender As Object, e As EventArgs) Handles RegenerateReinforcementButton.Click
         Me._footing.SlabStrips.Clear()
-        If Me._footing.SlabDesignData.BottomPrimary.C = 0 Then Me._footing.SlabDesignData.SetDefaultPreferredReinforcements(CountryLookup.GeneralInfo())
+        If Me._footing.SlabDesignData.BottomPrimary.CentreCoord = 0 Then Me._footing.SlabDesignData.SetDefaultPreferredReinforcements(CountryLookup.GeneralInfo())
         If Me._footing.Shape = 0 Then
             Me._footing.SlabStrips.AddRange(SlabStripModule.SlabStripGenerator.GenerateSlabStripsRect(_footing, 1))
         Else
@@ -276,20 +276,20 @@ Partial Friend Class FootingDesignForm
         Me.Refresh()
     End Sub
     Private Sub UpdateSlabStripFormData(ByRef footing As FootingModule.Footing)
-        BottomXCoverBox.Text = footing.SlabDesignData.BottomPrimary.C         'Slabstrip.Coverbottom
-        CTopTextBox.Text = footing.SlabDesignData.TopPrimary.C         'Slabstrip.CovertopX
-        BottomYCoverBox.Text = footing.SlabDesignData.BottomSecondary.C
-        CenterValueTextBox.Text = footing.SlabDesignData.TopSecondary.C
+        BottomXCoverBox.Text = footing.SlabDesignData.BottomPrimary.CentreCoord         'Slabstrip.Coverbottom
+        CTopTextBox.Text = footing.SlabDesignData.TopPrimary.CentreCoord         'Slabstrip.CovertopX
+        BottomYCoverBox.Text = footing.SlabDesignData.BottomSecondary.CentreCoord
+        CenterValueTextBox.Text = footing.SlabDesignData.TopSecondary.CentreCoord
 
         BottomXSpaceBox.Text = footing.SlabDesignData.BottomPrimary.Space
         RTopTextBox.Text = footing.SlabDesignData.TopPrimary.Space
         BottomYSpaceBox.Text = footing.SlabDesignData.BottomSecondary.Space
         RightTopValueTextBox.Text = footing.SlabDesignData.TopSecondary.Space
 
-        UpdateRcbxCombo(BottomXRebarCombo, footing.SlabDesignData.BottomPrimary.R)
-        UpdateRcbxCombo(BottomRightRowComboBox, footing.SlabDesignData.BottomSecondary.R)
-        UpdateRcbxCombo(RTopComboBox, footing.SlabDesignData.TopPrimary.R)
-        UpdateRcbxCombo(TopRightComboBox, footing.SlabDesignData.TopSecondary.R)
+        UpdateRcbxCombo(BottomXRebarCombo, footing.SlabDesignData.BottomPrimary.Bar)
+        UpdateRcbxCombo(BottomRightRowComboBox, footing.SlabDesignData.BottomSecondary.Bar)
+        UpdateRcbxCombo(RTopComboBox, footing.SlabDesignData.TopPrimary.Bar)
+        UpdateRcbxCombo(TopRightComboBox, footing.SlabDesignData.TopSecondary.Bar)
 
         DesignCodeCombo.SelectedIndex = footing.SlabDesignData.Category
         GeneralNotesBox.Text = footing.SlabDesignData.MaxSpacing
@@ -323,8 +323,8 @@ Partial Friend Class FootingDesignForm
         InputErrorProvider.SetError(sender, "")
         Dim selectedText As String = sender.Text
         Try
-            _footing.SlabDesignData.TopPrimary.R = SlabDesign.RebarFrom(CountryLookup.Rebars(), selectedText)
-            _footing.SlabDesignData.TopPrimary.Ast = (_footing.SlabDesignData.TopPrimary.R.SteelArea)
+            _footing.SlabDesignData.TopPrimary.Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), selectedText)
+            _footing.SlabDesignData.TopPrimary.SteelArea = (_footing.SlabDesignData.TopPrimary.Bar.SteelArea)
         Catch
         End Try
         Me.Invalidate()
@@ -333,8 +333,8 @@ Partial Friend Class FootingDesignForm
         InputErrorProvider.SetError(sender, "")
         Dim selectedText As String = sender.Text
         Try
-            _footing.SlabDesignData.TopSecondary.R = SlabDesign.RebarFrom(CountryLookup.Rebars(), selectedText)
-            _footing.SlabDesignData.TopSecondary.Ast = (_footing.SlabDesignData.TopSecondary.R.SteelArea)
+            _footing.SlabDesignData.TopSecondary.Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), selectedText)
+            _footing.SlabDesignData.TopSecondary.SteelArea = (_footing.SlabDesignData.TopSecondary.Bar.SteelArea)
         Catch
         End Try
         Me.Invalidate()
@@ -343,8 +343,8 @@ Partial Friend Class FootingDesignForm
         InputErrorProvider.SetError(sender, "")
         Dim selectedText As String = sender.Text
         Try
-            _footing.SlabDesignData.BottomPrimary.R = SlabDesign.RebarFrom(CountryLookup.Rebars(), selectedText)
-            _footing.SlabDesignData.BottomPrimary.Ast = (_footing.SlabDesignData.BottomPrimary.R.SteelArea)
+            _footing.SlabDesignData.BottomPrimary.Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), selectedText)
+            _footing.SlabDesignData.BottomPrimary.SteelArea = (_footing.SlabDesignData.BottomPrimary.Bar.SteelArea)
         Catch
         End Try
         Me.Invalidate()
@@ -353,8 +353,8 @@ Partial Friend Class FootingDesignForm
         InputErrorProvider.SetError(sender, "")
         Dim selectedText As String = sender.Text
         Try
-            _footing.SlabDesignData.BottomSecondary.R = SlabDesign.RebarFrom(CountryLookup.Rebars(), selectedText)
-            _footing.SlabDesignData.BottomSecondary.Ast = (_footing.SlabDesignData.BottomSecondary.R.SteelArea)
+            _footing.SlabDesignData.BottomSecondary.Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), selectedText)
+            _footing.SlabDesignData.BottomSecondary.SteelArea = (_footing.SlabDesignData.BottomSecondary.Bar.SteelArea)
         Catch
         End Try
         Me.Invalidate()

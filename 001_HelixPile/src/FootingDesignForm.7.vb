@@ -29,7 +29,7 @@ Partial Class FootingDesignForm
         Try
             Me.ValidateNumber(sender)
             Dim rdx As Double = sender.Value
-            Me._footing.SlabDesignData.TopPrimary.C = rdx
+            Me._footing.SlabDesignData.TopPrimary.CentreCoord = rdx
         Catch ex As Exception
             e.Cancel = True
             Me.InputErrorProvider.SetError(sender, ex.Message)
@@ -40,7 +40,7 @@ Partial Class FootingDesignForm
         Try
             Me.ValidateNumber(sender)
             Dim rdx As Double = sender.Value
-            Me._footing.SlabDesignData.BottomPrimary.C = rdx
+            Me._footing.SlabDesignData.BottomPrimary.CentreCoord = rdx
         Catch ex As Exception
             e.Cancel = True
             Me.InputErrorProvider.SetError(sender, ex.Message)
@@ -51,7 +51,7 @@ Partial Class FootingDesignForm
         Try
             Me.ValidateNumber(sender)
             Dim rdx As Double = sender.Value
-            Me._footing.SlabDesignData.TopSecondary.C = rdx
+            Me._footing.SlabDesignData.TopSecondary.CentreCoord = rdx
 
         Catch ex As Exception
             e.Cancel = True
@@ -63,7 +63,7 @@ Partial Class FootingDesignForm
         Try
             Me.ValidateNumber(sender)
             Dim rdx As Double = sender.Value
-            Me._footing.SlabDesignData.BottomSecondary.C = rdx
+            Me._footing.SlabDesignData.BottomSecondary.CentreCoord = rdx
         Catch ex As Exception
             e.Cancel = True
             Me.InputErrorProvider.SetError(sender, ex.Message)

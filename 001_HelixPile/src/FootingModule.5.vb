@@ -308,7 +308,7 @@ Partial Module FootingModule
             If op.Points.Count >= 1 Then
                 ' The line width is the bar diameter converted to pixels, with a minimum of 1 so
                 ' thin bars stay visible.
-                Dim thk As Integer = CInt(op.Rebar.D * CountryLookup.GeneralInfo().ModelScale * GS.XScale)
+                Dim thk As Integer = CInt(op.Rebar.Diameter * CountryLookup.GeneralInfo().ModelScale * GS.XScale)
                 thk = Math.Max(thk, 1)
                 Dim apen As New Pen(col, CSng(thk))
                 Dim i As Integer

@@ -421,7 +421,7 @@ AkiGuloAgios:
         Dim tmpY As Double
         Dim tmpPoisson As Double = 1
         Dim tmpTT As Integer = System.Math.Min(f.IsActive.GetUpperBound(0), TT)
-        If pc.SoilCode_Use Then tmpPoisson = SoilCodeDefaults.Columns(pc.SoilCode_Index).S(pc.SoilCode_Case).F_LP
+        If pc.SoilCode_Use Then tmpPoisson = SoilCodeDefaults.Columns(pc.SoilCode_Index).Cases(pc.SoilCode_Case).F_LP
         If X <= f.CenterX + f.BaseWidthX / 2 And X >= f.CenterX - f.BaseWidthX / 2 AndAlso Z > f.BaseElevation Then
             tmpAx = 0
             GoTo LeLe

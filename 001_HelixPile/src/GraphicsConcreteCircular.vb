@@ -64,7 +64,7 @@ Public Class GraphicsConcreteCircular : Inherits Graphics2D
                         Dim y As Single
                         X = ReinforcementLayers(j - 1).X1 + (CDbl(jj) - 1) / ReinforcementLayers(j - 1).nBars * (ReinforcementLayers(j - 1).X2 - ReinforcementLayers(j - 1).X1)
                         y = ReinforcementLayers(j - 1).Y1 + (CDbl(jj) - 1) / ReinforcementLayers(j - 1).nBars * (ReinforcementLayers(j - 1).Y2 - ReinforcementLayers(j - 1).Y1)
-                        drawFillCircle(penconcrete, Brushes.Black, ReinforcementLayers(j - 1).Bar.D, scf, X, y)
+                        drawFillCircle(penconcrete, Brushes.Black, ReinforcementLayers(j - 1).Bar.Diameter, scf, X, y)
                     Next
                 Next
 
@@ -150,7 +150,7 @@ Public Class GraphicsConcreteCircular : Inherits Graphics2D
                             Dim y As Single
                             X = PRS.Layers(i - 1).X1 + (CDbl(j) - 1) / PRS.Layers(i - 1).nBars * (PRS.Layers(i - 1).X2 - PRS.Layers(i - 1).X1)
                             y = PRS.Layers(i - 1).Y1 + (CDbl(j) - 1) / PRS.Layers(i - 1).nBars * (PRS.Layers(i - 1).Y2 - PRS.Layers(i - 1).Y1)
-                            drawFillCircle(penconcrete, Brushes.Magenta, PRS.Layers(i - 1).Bar.D, scf, X, y)
+                            drawFillCircle(penconcrete, Brushes.Magenta, PRS.Layers(i - 1).Bar.Diameter, scf, X, y)
                         Next
                     Next
 

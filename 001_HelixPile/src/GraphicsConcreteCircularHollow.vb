@@ -114,7 +114,7 @@ Public Class GraphicsConcreteCircularHollow
                         For k = 1 To ReinforcementLayers(layer - 1).nBars
                             X = ReinforcementLayers(layer - 1).X1 + (k - 1) / ReinforcementLayers(layer - 1).nBars * (ReinforcementLayers(layer - 1).X2 - ReinforcementLayers(layer - 1).X1)
                             Y = ReinforcementLayers(layer - 1).Y1 + (k - 1) / ReinforcementLayers(layer - 1).nBars * (ReinforcementLayers(layer - 1).Y2 - ReinforcementLayers(layer - 1).Y1)
-                            drawFillCircle(Pen, Brushes.Black, ReinforcementLayers(layer - 1).Bar.D, u, X, Y)
+                            drawFillCircle(Pen, Brushes.Black, ReinforcementLayers(layer - 1).Bar.Diameter, u, X, Y)
                         Next
                     Next
                 Else
@@ -177,7 +177,7 @@ Public Class GraphicsConcreteCircularHollow
                         For k = 1 To PRS.Layers(layer - 1).nBars
                             x1 = PRS.Layers(layer - 1).X1 + (k - 1) / PRS.Layers(layer - 1).nBars * (PRS.Layers(layer - 1).X2 - PRS.Layers(layer - 1).X1)
                             y1 = PRS.Layers(layer - 1).Y1 + (k - 1) / PRS.Layers(layer - 1).nBars * (PRS.Layers(layer - 1).Y2 - PRS.Layers(layer - 1).Y1)
-                            drawFillCircle(Pen, Brushes.Magenta, PRS.Layers(layer - 1).Bar.D, u, x1, y1)
+                            drawFillCircle(Pen, Brushes.Magenta, PRS.Layers(layer - 1).Bar.Diameter, u, x1, y1)
                         Next
                     Next
 

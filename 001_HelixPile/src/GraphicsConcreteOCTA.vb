@@ -53,7 +53,7 @@ Public Class GraphicsConcreteOCta
                     For μ = 1 To Reinforcementlayers.Count
                         For ν = 1 To Reinforcementlayers(μ - 1).nBars
 
-                            drawFillCircle(PbrFloor, Brushes.Black, Reinforcementlayers(μ - 1).Bar.D, scale, CSng(Reinforcementlayers(μ - 1).X1 + (ν - 1) / Reinforcementlayers(μ - 1).nBars * (Reinforcementlayers(μ - 1).X2 - Reinforcementlayers(μ - 1).X1)), CSng(Reinforcementlayers(μ - 1).Y1 + (ν - 1) / Reinforcementlayers(μ - 1).nBars * (Reinforcementlayers(μ - 1).Y2 - Reinforcementlayers(μ - 1).Y1)))
+                            drawFillCircle(PbrFloor, Brushes.Black, Reinforcementlayers(μ - 1).Bar.Diameter, scale, CSng(Reinforcementlayers(μ - 1).X1 + (ν - 1) / Reinforcementlayers(μ - 1).nBars * (Reinforcementlayers(μ - 1).X2 - Reinforcementlayers(μ - 1).X1)), CSng(Reinforcementlayers(μ - 1).Y1 + (ν - 1) / Reinforcementlayers(μ - 1).nBars * (Reinforcementlayers(μ - 1).Y2 - Reinforcementlayers(μ - 1).Y1)))
                         Next
                     Next
                 Else
@@ -125,7 +125,7 @@ Public Class GraphicsConcreteOCta
                     For μ = 1 To PRS.Layers.Count
                         For ν = 1 To PRS.Layers(μ - 1).nBars
 
-                            drawFillCircle(PbrFloor, Brushes.Magenta, PRS.Layers(μ - 1).Bar.D, scale, CSng(PRS.Layers(μ - 1).X1 + (ν - 1) / PRS.Layers(μ - 1).nBars * (PRS.Layers(μ - 1).X2 - PRS.Layers(μ - 1).X1)), CSng(PRS.Layers(μ - 1).Y1 + (ν - 1) / PRS.Layers(μ - 1).nBars * (PRS.Layers(μ - 1).Y2 - PRS.Layers(μ - 1).Y1)))
+                            drawFillCircle(PbrFloor, Brushes.Magenta, PRS.Layers(μ - 1).Bar.Diameter, scale, CSng(PRS.Layers(μ - 1).X1 + (ν - 1) / PRS.Layers(μ - 1).nBars * (PRS.Layers(μ - 1).X2 - PRS.Layers(μ - 1).X1)), CSng(PRS.Layers(μ - 1).Y1 + (ν - 1) / PRS.Layers(μ - 1).nBars * (PRS.Layers(μ - 1).Y2 - PRS.Layers(μ - 1).Y1)))
                         Next
                     Next
             End Select

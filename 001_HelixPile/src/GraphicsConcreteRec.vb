@@ -78,7 +78,7 @@ Public Class GraphicsConcreteRec
                         For b As Integer = 1 To eReinLayers(g - 1).nBars
                             Dim x As Single = eReinLayers(g - 1).X1 + (b - 1) / eReinLayers(g - 1).nBars * (eReinLayers(g - 1).X2 - eReinLayers(g - 1).X1)
                             Dim y As Single = eReinLayers(g - 1).Y1 + (b - 1) / eReinLayers(g - 1).nBars * (eReinLayers(g - 1).Y2 - eReinLayers(g - 1).Y1)
-                            drawFillCircle(lpen, Brushes.Black, eReinLayers(g - 1).Bar.D, scale, x, y)
+                            drawFillCircle(lpen, Brushes.Black, eReinLayers(g - 1).Bar.Diameter, scale, x, y)
 
                         Next
                     Next
@@ -179,7 +179,7 @@ Public Class GraphicsConcreteRec
                         For b As Integer = 1 To concCage.Layers(g - 1).nBars
                             Dim x As Single = concCage.Layers(g - 1).X1 + (b - 1) / concCage.Layers(g - 1).nBars * (concCage.Layers(g - 1).X2 - concCage.Layers(g - 1).X1)
                             Dim y As Single = concCage.Layers(g - 1).Y1 + (b - 1) / concCage.Layers(g - 1).nBars * (concCage.Layers(g - 1).Y2 - concCage.Layers(g - 1).Y1)
-                            drawFillCircle(lpen, Brushes.Magenta, concCage.Layers(g - 1).Bar.D, scale, x, y)
+                            drawFillCircle(lpen, Brushes.Magenta, concCage.Layers(g - 1).Bar.Diameter, scale, x, y)
 
                         Next
                     Next

@@ -553,7 +553,7 @@ Whoa:
                 Case Is = 1
                     Dim DtempExternal As Double = ModMain.HelicalAnchors(Me.Index).Dp
                     If ModMain.HelicalAnchors(Me.Index).HasExternalPipe Then DtempExternal = ModMain.HelicalAnchors(Me.Index).ExternalPipe.Dp
-                    If ModMain.HelicalAnchors(Me.Index).HasExternalRC Then DtempExternal = ModMain.HelicalAnchors(Me.Index).RC.H
+                    If ModMain.HelicalAnchors(Me.Index).HasExternalRC Then DtempExternal = ModMain.HelicalAnchors(Me.Index).RC.Height
                     D = DtempExternal * MyI.ConvDX
 
                 Case Is = 0
@@ -575,7 +575,7 @@ Whoa:
                 Case Is = 1
                     Dim DtempExternal As Double = ModMain.HelicalAnchors(Me.Index).Dp
                     If ModMain.HelicalAnchors(Me.Index).HasExternalPipe Then DtempExternal = ModMain.HelicalAnchors(Me.Index).ExternalPipe.Dp
-                    If ModMain.HelicalAnchors(Me.Index).HasExternalRC Then DtempExternal = ModMain.HelicalAnchors(Me.Index).RC.H
+                    If ModMain.HelicalAnchors(Me.Index).HasExternalRC Then DtempExternal = ModMain.HelicalAnchors(Me.Index).RC.Height
 
 
                     If ModMain.HelicalAnchors(Me.Index).MyPlates IsNot Nothing Then

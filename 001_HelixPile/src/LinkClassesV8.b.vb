@@ -301,8 +301,8 @@ SkipEndCorrection:
                                             ' diaphragm's Tf scaled by the project span, not the
                                             ' section Width.
                                             If MyWallSectionObj.WallTypeClassIndex = BinaryResources.GetInt(75) Then
-                                                dW = (MyWallSectionObj.Diaphragm(BinaryResources.GetInt(1)).Tf * ProjectInfo.Span) / BinaryResources.GetDouble(11)
-                                                MyWallWidth = MyWallSectionObj.Diaphragm(BinaryResources.GetInt(1)).Tf * ProjectInfo.Span
+                                                dW = (MyWallSectionObj.Diaphragm(BinaryResources.GetInt(1)).FlangeThickness * ProjectInfo.Span) / BinaryResources.GetDouble(11)
+                                                MyWallWidth = MyWallSectionObj.Diaphragm(BinaryResources.GetInt(1)).FlangeThickness * ProjectInfo.Span
                                             End If
                                         Else
                                             Dim thisDS As Integer = thisPRoject.WallPerimeters(WP_Index).SEGS(WS_Index).DSindex
@@ -350,7 +350,7 @@ SkipEndCorrection:
                                         Dim StructuralWalerSectionObj As WallDesign.Wall = thisPRoject.Walls(thisPRoject.WallPerimeters(ThisStructuralwalerObject.WP_Index).SEGS(ThisStructuralwalerObject.WS_Index).WallSectionIndex)
                                         W2 = StructuralWalerSectionObj.Width
                                         If StructuralWalerSectionObj.WallTypeClassIndex = BinaryResources.GetInt(75) Then
-                                            W2 = StructuralWalerSectionObj.Diaphragm(BinaryResources.GetInt(1)).Tf * ProjectInfo.Span
+                                            W2 = StructuralWalerSectionObj.Diaphragm(BinaryResources.GetInt(1)).FlangeThickness * ProjectInfo.Span
                                         End If
                                     Else
                                         Dim thisDS As Integer = thisPRoject.WallPerimeters(ThisStructuralwalerObject.WP_Index).SEGS(ThisStructuralwalerObject.WS_Index).DSindex

@@ -274,8 +274,8 @@ Partial Module LoadTestHelpers
             timberSection.Name = sectionName
             timberSection.ConcMatIndex = BinaryResources.GetInt(1)
 
-            timberSection.RStop(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(8)
-            timberSection.RSbot(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(8)
+            timberSection.RStop(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(8)
+            timberSection.RSbot(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(8)
             timberSection.ShearSpacingVertical = BinaryResources.GetDouble(8)
             timberSection.ShearRebar = CountryLookup.Rebars(BinaryResources.GetInt(1))
             timberSection.Area = width ^ BinaryResources.GetDouble(11) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(15)
@@ -324,12 +324,12 @@ Partial Module LoadTestHelpers
 
             squareConcreteSection.Name = $"Concrete Square {symRebar1size}x{symRebar1size} cm"
 
-            squareConcreteSection.RStop(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(15)
-            squareConcreteSection.RStop(BinaryResources.GetInt(1)).C = BinaryResources.GetDouble(245)
-            squareConcreteSection.RStop(BinaryResources.GetInt(1)).R = CountryLookup.Rebars(BinaryResources.GetInt(19))
-            squareConcreteSection.RSbot(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(15)
-            squareConcreteSection.RSbot(BinaryResources.GetInt(1)).C = BinaryResources.GetDouble(245)
-            squareConcreteSection.RSbot(BinaryResources.GetInt(1)).R = CountryLookup.Rebars(BinaryResources.GetInt(19))
+            squareConcreteSection.RStop(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(15)
+            squareConcreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord = BinaryResources.GetDouble(245)
+            squareConcreteSection.RStop(BinaryResources.GetInt(1)).Bar = CountryLookup.Rebars(BinaryResources.GetInt(19))
+            squareConcreteSection.RSbot(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(15)
+            squareConcreteSection.RSbot(BinaryResources.GetInt(1)).CentreCoord = BinaryResources.GetDouble(245)
+            squareConcreteSection.RSbot(BinaryResources.GetInt(1)).Bar = CountryLookup.Rebars(BinaryResources.GetInt(19))
 
             squareConcreteSection.ShearSpacingVertical = BinaryResources.GetDouble(92)
             squareConcreteSection.ShearRebar = CountryLookup.Rebars(BinaryResources.GetInt(3))

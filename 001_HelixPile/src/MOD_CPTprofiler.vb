@@ -431,8 +431,8 @@ Module MOD_CPTprofiler
             ' 
             RemoveMergeOddLayers(s1, Hmax)
             ' 
-            MyB.MyLayers.Clear()
-            MyB.MyLayers.Add(New SoilLayer())
+            MyB.Layers.Clear()
+            MyB.Layers.Add(New SoilLayer())
             Dim myS As New List(Of Soil)
             If ResetSoils Then
                 Soil.RedimPreserve(SL, 0)
@@ -454,7 +454,7 @@ Module MOD_CPTprofiler
                 ' OCR is floored at 1. For KoNC 0.5, OCR 4 and nOCR 0.5, Ko = 0.5 × 2 = 1.0.
                 l.OCR = Math.Max(s1(i).AverageSL.OCR, 1)
                 l.Ko = s1(i).AverageSL.KoNC * (l.OCR ^ s1(i).AverageSL.nOCR)
-                MyB.MyLayers.Add(l)
+                MyB.Layers.Add(l)
             Next
             MyB.SortLayersBasedOnElevation()
             MyB.Z = ELref

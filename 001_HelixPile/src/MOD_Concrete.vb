@@ -881,31 +881,31 @@ Module MOD_Concrete
         Try
             ' Rn is the modular ratio Es/Ec, with Es = 29000 ksi and Ec = 57000*sqrt(f'c in psi)
             ' psi. For Fc = 4 ksi, Ec is about 3605 ksi and Rn about 8.04.
-            Rn = 29000.0! / (57000.0! * Sqrt(SL.Fc * 1000.0!) / 1000.0!)
+            Rn = 29000.0! / (57000.0! * Sqrt(SL.ConcreteStrength * 1000.0!) / 1000.0!)
 
             Select Case TopM
                 Case True
-                    Ast = SL.RStop(0).Ast
-                    Asb = SL.RSbot(0).Ast
-                    Dsteel = SL.H - SL.RStop(0).C
-                    Dcompsteel = SL.RSbot(0).C
+                    Ast = SL.RStop(0).SteelArea
+                    Asb = SL.RSbot(0).SteelArea
+                    Dsteel = SL.Height - SL.RStop(0).CentreCoord
+                    Dcompsteel = SL.RSbot(0).CentreCoord
                 Case False
-                    Ast = SL.RSbot(0).Ast
-                    Asb = SL.RStop(0).Ast
-                    Dsteel = SL.H - SL.RSbot(0).C
-                    Dcompsteel = SL.RStop(0).C
+                    Ast = SL.RSbot(0).SteelArea
+                    Asb = SL.RStop(0).SteelArea
+                    Dsteel = SL.Height - SL.RSbot(0).CentreCoord
+                    Dcompsteel = SL.RStop(0).CentreCoord
             End Select
             ' The compression layer is scaled by (Rn - 1)/Rn so the concrete it displaces is not
             ' counted twice in the transformed section.
             Asb = Asb * (Rn - 1) / Rn
             'D Calcs
-            tempA1 = (2 * Rn * (Ast + Asb)) ^ 2 + 4 * SL.Bf * 2 * Rn * (Dsteel * Ast + Dcompsteel * Asb)
+            tempA1 = (2 * Rn * (Ast + Asb)) ^ 2 + 4 * SL.FlangeWidth * 2 * Rn * (Dsteel * Ast + Dcompsteel * Asb)
             ' D is the positive root of Bf*D^2 + 2*Rn*(Ast + Asb)*D - 2*Rn*(Dsteel*Ast +
             ' Dcompsteel*Asb) = 0. This is the cracked elastic neutral-axis depth, where the first
             ' moments of the concrete and the transformed steel balance.
-            D = (-2 * Rn * (Ast + Asb) + Sqrt(tempA1)) / (2 * SL.Bf)
+            D = (-2 * Rn * (Ast + Asb) + Sqrt(tempA1)) / (2 * SL.FlangeWidth)
             'solve for Stress conditions of the slab
-            SteelTensileF = SL.Fy / 29000.0
+            SteelTensileF = SL.SteelYieldStrength / 29000.0
             SteelComprF = SteelTensileF
 
             ' Cc is the extreme-fibre concrete strain and Asp the compression-steel strain when
@@ -919,36 +919,36 @@ Module MOD_Concrete
             ' compression steel ignored.
             If Asp <= SteelComprF And Cc <= 0.003 Then
                 'NO NEED TO USE C
-                Ff = Ast * SL.Fy
-                Fyll = Asb * SL.Fy * Asp / SteelComprF
+                Ff = Ast * SL.SteelYieldStrength
+                Fyll = Asb * SL.SteelYieldStrength * Asp / SteelComprF
                 ' The stress-block depth is taken as 0.85*D. The block force is scaled by Cc/0.003
                 ' while the concrete is below crushing strain.
                 Dt = 0.85 * D 'CB272
-                CStress = Cc / 0.003 * (Dt * 0.85 * SL.Fc * SL.Bf) 'CB272
+                CStress = Cc / 0.003 * (Dt * 0.85 * SL.ConcreteStrength * SL.FlangeWidth) 'CB272
             Else
                 'make steel yield
                 Cc = 0.003
                 es = Cc * (Dsteel - D) / D
                 Asp = Cc * (D - Dcompsteel) / D
                 If Asp <= SteelComprF And es <= SteelComprF Then
-                    Ff = es * Ast * SL.Fy / SteelComprF
-                    Fyll = Asb * SL.Fy * Asp / SteelComprF
+                    Ff = es * Ast * SL.SteelYieldStrength / SteelComprF
+                    Fyll = Asb * SL.SteelYieldStrength * Asp / SteelComprF
                     Dt = 0.85 * D  'CB272
-                    CStress = Cc / 0.003 * (Dt * 0.85 * SL.Fc * SL.Bf) 'CB272
+                    CStress = Cc / 0.003 * (Dt * 0.85 * SL.ConcreteStrength * SL.FlangeWidth) 'CB272
                 Else
                     Asp = SteelComprF
                     eT = (Dsteel - D) * Asp / (D - Dcompsteel)
                     Cc = D * Asp / (D - Dcompsteel)
                     If eT <= SteelComprF And Cc <= 0.003 Then
-                        Ff = eT * Ast * SL.Fy / SteelComprF
-                        Fyll = Asb * SL.Fy * Asp / SteelComprF
+                        Ff = eT * Ast * SL.SteelYieldStrength / SteelComprF
+                        Fyll = Asb * SL.SteelYieldStrength * Asp / SteelComprF
                         Dt = 0.85 * D  'CB272
-                        CStress = Cc / 0.003 * (Dt * 0.85 * SL.Fc * SL.Bf) 'cb272
+                        CStress = Cc / 0.003 * (Dt * 0.85 * SL.ConcreteStrength * SL.FlangeWidth) 'cb272
                     Else
-                        Ff = Ast * SL.Fy
+                        Ff = Ast * SL.SteelYieldStrength
                         ' The fallback block depth comes from force balance, As*Fy/(0.85*Fc*Bf).
                         ' Ast = 1, Fy = 60, Fc = 4 and Bf = 12 give Dt of about 1.47.
-                        Dt = Ff / (SL.Bf * 0.85 * SL.Fc)
+                        Dt = Ff / (SL.FlangeWidth * 0.85 * SL.ConcreteStrength)
                         CStress = Ff
                         Fyll = 0.0
                     End If
@@ -980,12 +980,12 @@ Module MOD_Concrete
         Dim L2 As Double = L ^ 2
 
         yb = g
-        A = S.A
+        A = S.Area
         Select Case S.Type
             Case ConcType.Simple
-                A = S.H * S.Bf
+                A = S.Height * S.FlangeWidth
             Case ConcType.T_Beam, ConcType.IMinus_beam, ConcType.UP_IBeam, ConcType.LCurvedI
-                A = A_Tbeam(S.Bf, S.Tw, S.Tf, S.H)
+                A = A_Tbeam(S.FlangeWidth, S.WebThickness, S.FlangeThickness, S.Height)
         End Select
 
         ' Area times unit weight over L squared. H = 12, Bf = 12 and g = 0.15 with ConvLD = 12
@@ -1012,11 +1012,11 @@ Module MOD_Concrete
         End If
         Try
             I_RectBeamUncracked(S, Esteel, Yc)
-            Ig = I_rect(S.Bf, S.H)
+            Ig = I_rect(S.FlangeWidth, S.Height)
             ' Cracking moment Ig*fr/(H/2) with fr = 7.5*sqrt(f'c) in ksi, without the division by
             ' 12 used in M_CrackedRectBeam. Bf = 12, H = 12 and Fc = 4 give Ig = 1728, fr of about
             ' 0.474 and Mcr of about 136.6.
-            Mcr = Ig * Sqrt(S.Fc * 1000) * 7.5 / (1000 * S.H / 2)
+            Mcr = Ig * Sqrt(S.ConcreteStrength * 1000) * 7.5 / (1000 * S.Height / 2)
             If Abs(M) <= Mcr Then
                 Ie = Ig
             Else
@@ -1050,13 +1050,13 @@ Module MOD_Concrete
     ''' </summary>
     Public Function I_RectBeamUncracked(ByRef S As ConcreteSection, ByVal Esteel As Double, ByRef Yc As Double) As Double
         Dim H As Double, B As Double, AsTop As Double, AsBot As Double, Ctop As Double, Cbot As Double, Ig As Double
-        Dim n As Double = Esteel / S.E
-        H = S.H
-        B = S.Bf
-        Ctop = S.RStop(0).C
-        Cbot = S.RSbot(0).C
-        AsTop = S.RStop(0).Ast
-        AsBot = S.RSbot(0).Ast
+        Dim n As Double = Esteel / S.ElasticModulus
+        H = S.Height
+        B = S.FlangeWidth
+        Ctop = S.RStop(0).CentreCoord
+        Cbot = S.RSbot(0).CentreCoord
+        AsTop = S.RStop(0).SteelArea
+        AsBot = S.RSbot(0).SteelArea
         Dim Qs As Double = B * H * H / 2 + AsTop * (n - 1) * (H - Ctop) + AsBot * (n - 1) * Cbot
         Dim At As Double = B * H + AsTop * (n - 1) + AsBot * (n - 1)
         Try
@@ -1074,7 +1074,7 @@ Module MOD_Concrete
     ''' the top fibre at H - Yc.
     ''' </summary>
     Public Function M_CrackedRectBeam(ByRef S As ConcreteSection, ByVal Esteel As Double, ByVal M As Double) As Double
-        Dim fr As Double = Sqrt(S.Fc * 1000) * 7.5 / 1000
+        Dim fr As Double = Sqrt(S.ConcreteStrength * 1000) * 7.5 / 1000
         Dim Ig As Double, Mcr As Double, Yc As Double
         Ig = I_RectBeamUncracked(S, Esteel, Yc)
         If M >= 0 Then
@@ -1085,7 +1085,7 @@ Module MOD_Concrete
             End Try
         Else
             Try
-                Mcr = Ig * fr / (S.H - Yc) / 12
+                Mcr = Ig * fr / (S.Height - Yc) / 12
             Catch ex As Exception
                 Mcr = 0
             End Try
@@ -1099,14 +1099,14 @@ Module MOD_Concrete
     ''' using the larger root. No real root, or a negative x, returns 0.
     ''' </summary>
     Public Function I_RectCrackBot(ByRef S As ConcreteSection, ByVal Esteel As Double) As Double
-        Dim dBot As Double = S.RSbot(0).C
-        Dim dTop As Double = S.RStop(0).C
-        Dim d As Double = S.H - dBot
-        Dim B As Double = S.Bf
-        Dim AsTop As Double = S.RStop(0).Ast
-        Dim AsBot As Double = S.RSbot(0).Ast
+        Dim dBot As Double = S.RSbot(0).CentreCoord
+        Dim dTop As Double = S.RStop(0).CentreCoord
+        Dim d As Double = S.Height - dBot
+        Dim B As Double = S.FlangeWidth
+        Dim AsTop As Double = S.RStop(0).SteelArea
+        Dim AsBot As Double = S.RSbot(0).SteelArea
         Dim X1 As Double, X2 As Double
-        Dim n As Double = Esteel / S.E
+        Dim n As Double = Esteel / S.ElasticModulus
         Dim Icr As Double, Ics As Double, Ist As Double
         Dim qa As Double = B / 2
         Dim qb As Double = (n - 1) * AsTop + n * AsBot
@@ -1131,14 +1131,14 @@ Module MOD_Concrete
     ''' tension steel, and x measured from the bottom face.
     ''' </summary>
     Public Function I_RectCrackTOP(ByRef S As ConcreteSection, ByVal Esteel As Double) As Double
-        Dim dTop As Double = S.RStop(0).C
-        Dim dBot As Double = S.RSbot(0).C
-        Dim d As Double = S.H - dBot
-        Dim B As Double = S.Bf
-        Dim AsBot As Double = S.RSbot(0).Ast
-        Dim AsTop As Double = S.RStop(0).Ast
+        Dim dTop As Double = S.RStop(0).CentreCoord
+        Dim dBot As Double = S.RSbot(0).CentreCoord
+        Dim d As Double = S.Height - dBot
+        Dim B As Double = S.FlangeWidth
+        Dim AsBot As Double = S.RSbot(0).SteelArea
+        Dim AsTop As Double = S.RStop(0).SteelArea
         Dim X1 As Double, X2 As Double
-        Dim n As Double = Esteel / S.E
+        Dim n As Double = Esteel / S.ElasticModulus
         Dim Icr As Double, Ics As Double, Ist As Double
         Dim qa As Double = B / 2
         Dim qb As Double = (n - 1) * AsBot + n * AsTop
@@ -1161,11 +1161,11 @@ Module MOD_Concrete
     ''' the top steel, the concrete and the bottom steel, with the bottom layer at zero arm.
     ''' </summary>
     Public Function X_PLCentroid_Rect(ByRef S As ConcreteSection) As Double
-        Dim Fst As Double = S.RStop(0).Ast * S.Fy
+        Dim Fst As Double = S.RStop(0).SteelArea * S.SteelYieldStrength
         Dim Fcc As Double
-        Dim Fsb As Double = S.RSbot(0).Ast * S.Fy
-        Fcc = 0.85 * S.H * S.Bf
-        Return (Fst * (S.H - S.RStop(0).C - S.RSbot(0).C) + Fcc * (S.H / 2 - S.RSbot(0).C)) / (Fst + Fcc + Fsb)
+        Dim Fsb As Double = S.RSbot(0).SteelArea * S.SteelYieldStrength
+        Fcc = 0.85 * S.Height * S.FlangeWidth
+        Return (Fst * (S.Height - S.RStop(0).CentreCoord - S.RSbot(0).CentreCoord) + Fcc * (S.Height / 2 - S.RSbot(0).CentreCoord)) / (Fst + Fcc + Fsb)
     End Function
 
     ''' <summary>
@@ -1174,25 +1174,25 @@ Module MOD_Concrete
     ''' back by reference.
     ''' </summary>
     Public Function eB_RectCol(ByRef S As ConcreteSection, ByRef Pb As Double, ByRef Mb As Double) As Double
-        Dim AsBot As Double = S.RSbot(0).Ast
-        Dim AsTop As Double = S.RStop(0).Ast
+        Dim AsBot As Double = S.RSbot(0).SteelArea
+        Dim AsTop As Double = S.RStop(0).SteelArea
         Dim Cconc As Double, Csteel As Double
-        Dim T As Double = S.RSbot(0).Ast * S.Fy
-        Dim d As Double = S.H - S.RSbot(0).C
-        Dim dp As Double = S.RStop(0).C
+        Dim T As Double = S.RSbot(0).SteelArea * S.SteelYieldStrength
+        Dim d As Double = S.Height - S.RSbot(0).CentreCoord
+        Dim dp As Double = S.RStop(0).CentreCoord
         Dim Xpl As Double = X_PLCentroid_Rect(S)
         Dim cb As Double
         Dim B1 As Double = 0.85
-        Dim ey As Double = S.Fy / 29000
+        Dim ey As Double = S.SteelYieldStrength / 29000
         Dim Es As Double = 29000
         ' cb = 0.003*Es*d/(0.003*Es + fy) with stresses in psi, and 0.003*29,000,000 = 87000. d =
         ' 10 and Fy = 60 give cb of about 5.92.
-        cb = 87000 * d / (S.Fy * 1000 + 87000)
+        cb = 87000 * d / (S.SteelYieldStrength * 1000 + 87000)
         Dim ab As Double = cb * B1
-        Cconc = 0.85 * S.Fc * S.Bf * B1 * cb
+        Cconc = 0.85 * S.ConcreteStrength * S.FlangeWidth * B1 * cb
         ' The compression-steel stress is limited to yield and reduced by the 0.85*Fc of the
         ' displaced concrete.
-        Csteel = Min((cb - S.RStop(0).C) * 0.003 / cb, ey) * Es * AsTop - 0.85 * S.Fc * AsTop
+        Csteel = Min((cb - S.RStop(0).CentreCoord) * 0.003 / cb, ey) * Es * AsTop - 0.85 * S.ConcreteStrength * AsTop
         Pb = Cconc + Csteel - T
         Dim eb As Double = (Cconc * (d - ab / 2 - Xpl) + Csteel * (d - dp - Xpl) + T * Xpl) / Pb
         Mb = Pb * eb / 12
@@ -1285,7 +1285,7 @@ Module MOD_Concrete
     ''' with Fc = 4, Fy = 60 and 1 in2 per layer gives 0.85*4*142 + 60*2, about 602.8.
     ''' </summary>
     Public Function Pn_RegionI_RectConc(ByRef S As ConcreteSection) As Double
-        Return 0.85 * S.Fc * (S.Bf * S.H - S.RSbot(0).Ast - S.RStop(0).Ast) + S.Fy * (S.RSbot(0).Ast + S.RStop(0).Ast)
+        Return 0.85 * S.ConcreteStrength * (S.FlangeWidth * S.Height - S.RSbot(0).SteelArea - S.RStop(0).SteelArea) + S.SteelYieldStrength * (S.RSbot(0).SteelArea + S.RStop(0).SteelArea)
     End Function
 
     ''' <summary>
@@ -1298,21 +1298,21 @@ Module MOD_Concrete
         Dim ecu As Double = 0.003
         Dim B1 As Double = 0.85
         Dim Cs As Double, Ts As Double, Xpl As Double, X As Double
-        Dim d As Double = S.H - S.RSbot(0).C
-        Dim dp As Double = S.RStop(0).C
+        Dim d As Double = S.Height - S.RSbot(0).CentreCoord
+        Dim dp As Double = S.RStop(0).CentreCoord
         Dim Lead As Double
         Dim Es As Double = 29000
         Dim A3 As Double, A2 As Double, A1 As Double, A0 As Double
         Dim Found As Boolean = False
         Dim Pn As Double, Arm As Double
         Dim Tol As Double = 0.1
-        B1 = CONC_B1(S.Fc, 1)
+        B1 = CONC_B1(S.ConcreteStrength, 1)
         Xpl = X_PLCentroid_Rect(S)
         ' The compression steel is taken at yield, less the 0.85*Fc of the concrete it displaces.
-        Cs = S.RStop(0).Ast * (S.Fy - 0.85 * S.Fc)
+        Cs = S.RStop(0).SteelArea * (S.SteelYieldStrength - 0.85 * S.ConcreteStrength)
         Dim Mcs As Double = Cs * (d - dp - Xpl - e)
-        K1 = 0.85 * S.Fc * B1 * S.Bf
-        K2 = Es * S.RSbot(0).Ast * ecu * (Xpl + e)
+        K1 = 0.85 * S.ConcreteStrength * B1 * S.FlangeWidth
+        K2 = Es * S.RSbot(0).SteelArea * ecu * (Xpl + e)
         A3 = -K1 * B1 / 2
         Arm = d - Xpl - e
         A2 = K1 * Arm
@@ -1331,8 +1331,8 @@ Module MOD_Concrete
         If Found Then
             ' eT is not capped at yield here, so the tension force is Es*eT*As as computed.
             eT = ecu * (d - X) / X
-            Ts = S.RSbot(0).Ast * Es * eT
-            Pn = 0.85 * S.Fc * B1 * S.Bf * X + Cs - Ts
+            Ts = S.RSbot(0).SteelArea * Es * eT
+            Pn = 0.85 * S.ConcreteStrength * B1 * S.FlangeWidth * X + Cs - Ts
             Mn = Pn * e / 12
         Else
             Pn = Pn_RegionI_RectConc(S)
@@ -1347,18 +1347,18 @@ Module MOD_Concrete
     ''' </summary>
     Public Function Pn_RegionIII_RectConc(ByRef S As ConcreteSection, ByRef e As Double, ByRef Mn As Double) As Double
         Dim m As Double, rho As Double, rhoP As Double, e1 As Double
-        Dim d As Double = S.H - S.RSbot(0).C
-        Dim dp As Double = S.RStop(0).C
+        Dim d As Double = S.Height - S.RSbot(0).CentreCoord
+        Dim dp As Double = S.RStop(0).CentreCoord
         Dim Xpl As Double = X_PLCentroid_Rect(S)
-        m = S.Fy / (0.85 * S.Fc)
-        rho = S.RSbot(0).Ast / (S.Bf * d)
-        rhoP = S.RStop(0).Ast / (S.Bf * d)
+        m = S.SteelYieldStrength / (0.85 * S.ConcreteStrength)
+        rho = S.RSbot(0).SteelArea / (S.FlangeWidth * d)
+        rhoP = S.RStop(0).SteelArea / (S.FlangeWidth * d)
         e1 = Xpl + e
         Dim T1 As Double = rhoP * (m - 1) - rho * m + (1 - e1 / d)
         Dim T2 As Double = (1 - e1 / d) ^ 2
         Dim T3 As Double = 2 * (e1 / d * (rho * m - rhoP * m + rhoP) + rhoP * (m - 1) * (1 - dp / d))
         ' The Max keeps the square root real when T2 + T3 is negative.
-        Dim Pn As Double = 0.85 * S.Fc * S.Bf * d * (T1 + Sqrt(Max(T2 + T3, 0)))
+        Dim Pn As Double = 0.85 * S.ConcreteStrength * S.FlangeWidth * d * (T1 + Sqrt(Max(T2 + T3, 0)))
         Mn = Pn * e / 12
         Return Pn
     End Function
@@ -1406,7 +1406,7 @@ Module MOD_Concrete
                     While Pa < Pi1
                         Pi1 = Pn_RectConc(SC, ecc, Mn, et)
                         ecc += de
-                        If ecc > 100 * S.H Then Exit While
+                        If ecc > 100 * S.Height Then Exit While
                     End While
                     Mu = PHI_B * Mn
                 End If
@@ -1425,7 +1425,7 @@ Module MOD_Concrete
                         While Pi1 > Pa
                             Pi1 = Pn_RectConc(SR, ecc, Mn, et)
                             ecc += de
-                            If ecc > 100 * S.H Then Exit While
+                            If ecc > 100 * S.Height Then Exit While
                         End While
                         Mu = PHI_B * Mn
                     End If
@@ -3446,7 +3446,7 @@ EndOfFunction:
                           ByVal Fspy As Double, ByVal Asp As Double,
                           ByRef EyREB As Double,
                           ByRef MyI As ProjectInformation) As Double
-        Dim Nreb As Integer = S.RStop(0).N
+        Dim Nreb As Integer = S.RStop(0).Position2
         Dim i As Integer
         Dim Dc As Double
         Dim RC As Double
@@ -3456,10 +3456,10 @@ EndOfFunction:
         Dim PMAX As Double
         Dim RCOVER As Double = 0.7
         eyPROV = EyREB
-        Dc = S.H - 2 * S.RStop(0).C
+        Dc = S.Height - 2 * S.RStop(0).CentreCoord
         STEP1 = Dc / 2
         ' RC reaches the outer edge of the bars: the bar-circle diameter plus one bar diameter.
-        RC = Dc + S.RStop(0).R.D
+        RC = Dc + S.RStop(0).Bar.D
 
         ' A cover larger than H/2 gives a negative bar-circle radius, which skips the calculation
         ' and returns 0.
@@ -3469,7 +3469,7 @@ EndOfFunction:
             ReDim XR(Nreb - 1)
             ReDim YR(Nreb - 1)
             For i = 0 To Nreb - 1
-                AR(i) = S.RStop(0).R.Ast
+                AR(i) = S.RStop(0).Bar.Ast
             Next i
 
             'DETERMINE REBAR COORDINATES
@@ -3477,14 +3477,14 @@ EndOfFunction:
 
             If R_Spiral = True Then RCOVER = 0.75
 
-            PMAX = RCOVER * CIRCOL_Pn(AR, S.H, RC, 1.5, R_Spiral, S.Fy, S.Fc, Fspy, Asp, MyI)
+            PMAX = RCOVER * CIRCOL_Pn(AR, S.Height, RC, 1.5, R_Spiral, S.SteelYieldStrength, S.ConcreteStrength, Fspy, Asp, MyI)
 
             If P > PMAX Then
                 CMULT = 0.0
             Else
-                ey = eyPROV / S.E '15dec08
-                CIRCOL_FindEB(XR, YR, AR, Dc, S.Fy, S.Fc, eyPROV, ey, Pb, Mb)   '15dec08
-                If P = 0 Then CMULT = CIRCOL_Mo(XR, YR, AR, RC, S.Fy, S.Fc, eyPROV, S.E, MyU, MyI)   '15dec08
+                ey = eyPROV / S.ElasticModulus '15dec08
+                CIRCOL_FindEB(XR, YR, AR, Dc, S.SteelYieldStrength, S.ConcreteStrength, eyPROV, ey, Pb, Mb)   '15dec08
+                If P = 0 Then CMULT = CIRCOL_Mo(XR, YR, AR, RC, S.SteelYieldStrength, S.ConcreteStrength, eyPROV, S.ElasticModulus, MyU, MyI)   '15dec08
             End If
         End If
         PHI_M = 0.9
@@ -3739,7 +3739,7 @@ EndOfFunction:
     Public Function Vconc_Cap_Rect(ByRef S As ConcreteSection, ByRef Av As Double, ByRef Sv As Double,
                                    ByRef Mu As Double, ByRef Vu As Double, ByRef Nu As Double,
                                    ByVal OptionIncludeAxial As Boolean, ByVal OptionIsCircularB As Boolean) As Double
-        Dim Fcp As Double = S.Fc * 1000.0
+        Dim Fcp As Double = S.ConcreteStrength * 1000.0
         Dim M As Double, V As Double, D As Double, dt As Double, p As Double
         Dim AA As Double
         Dim Bw As Double
@@ -3749,29 +3749,29 @@ EndOfFunction:
         Dim Vcap As Double
         'Circular sections limit reinf ratios are not yet decided at RenveVo!
         Try
-            D = S.H
+            D = S.Height
 
             If S.Type = ConcType.CircBarCol Or S.Type = ConcType.CircCol Or S.Type = ConcType.CircBarColSpecial Then
                 ' For circular types Bf is set to H. S is ByRef, so the caller's section sees the
                 ' change.
-                S.Bf = S.H
+                S.FlangeWidth = S.Height
             End If
 
             If Vu >= 0 Then
-                dt = S.H - S.RSbot(0).C
-                p = S.RSbot(0).Ast / (S.Bf * dt)
+                dt = S.Height - S.RSbot(0).CentreCoord
+                p = S.RSbot(0).SteelArea / (S.FlangeWidth * dt)
             Else
-                dt = S.H - S.RStop(0).C
-                p = S.RStop(0).Ast / (S.Bf * dt)
+                dt = S.Height - S.RStop(0).CentreCoord
+                p = S.RStop(0).SteelArea / (S.FlangeWidth * dt)
             End If
 
             ' Bw holds Bf*d, the shear area, not a width.
-            Bw = S.Bf * dt
-            AA = S.Bf * S.H
+            Bw = S.FlangeWidth * dt
+            AA = S.FlangeWidth * S.Height
             If OptionIsCircularB Then
-                AA = S.A
-                dt = S.H - S.RSbot(0).C
-                p = S.RStop(0).Ast / AA
+                AA = S.Area
+                dt = S.Height - S.RSbot(0).CentreCoord
+                p = S.RStop(0).SteelArea / AA
             End If
 
             ' Mu is in kip*ft and is turned into kip*in to match dt.
@@ -3868,7 +3868,7 @@ firstExit:
         Dim FY_1 As Double
         Dim VuTOT As Double
 
-        Sv = SL.Sv
+        Sv = SL.ShearSpacingVertical
         Dim SL1 As ConcreteSection
         SL1 = New ConcreteSection(0)
 
@@ -3887,16 +3887,16 @@ firstExit:
         'get verticals contribution
         PHI_V = CC.Fv
 
-        FY_1 = SL1.Fy
+        FY_1 = SL1.SteelYieldStrength
         ' The transverse steel yield is limited to 60 ksi.
         If FY_1 > 60 Then FY_1 = 60
         ' The concrete part uses the circular option of Vconc_Cap_Rect, which sets SL1.Bf to H.
         VcapX = PHI_V * Vconc_Cap_Rect(SL1, Av, Sv, Mu, Vu, Nu, OptionIncludeAxial, True) '10Jul14 Replaced 0 with MU
 
         'Calculate Concrete Ag
-        D = SL1.H - 2 * SL1.RStop(0).C
+        D = SL1.Height - 2 * SL1.RStop(0).CentreCoord
         'For computations based in minimum concrete area
-        D = Math.Max(D, SL1.H * 0.8)
+        D = Math.Max(D, SL1.Height * 0.8)
         ' The core diameter is not taken below 0.8*H. H = 24 and C = 3 give max(18, 19.2) = 19.2
         ' and Ag of about 289.5.
         Ag = PI * D ^ 2 / 4.0
@@ -3913,7 +3913,7 @@ firstExit:
         VcapS = PHI_V * Vc
 
         ' 4*sqrt(f'c)*Ag in kips. Fc = 4 and Ag = 289.5 give about 73.2.
-        VsMax = 4 * Math.Sqrt(SL1.Fc * 1000) * Ag / 1000  'this computed to Concrete section
+        VsMax = 4 * Math.Sqrt(SL1.ConcreteStrength * 1000) * Ag / 1000  'this computed to Concrete section
         ' Steel shear above twice this limit fails at once. VuTOT is still 0 at that point, so 0
         ' is returned.
         If VcapS > VsMax * 2 Then
@@ -3973,18 +3973,18 @@ exhand:
     ''' </summary>
     Public Function Vconc_Cap_CIRC(ByRef S As ConcreteSection, ByRef Av As Double, ByRef Sv As Double,
                                    ByRef Mu As Double, ByRef Vu As Double) As Double
-        Dim Fcp As Double = S.Fc * 1000.0!
+        Dim Fcp As Double = S.ConcreteStrength * 1000.0!
         Dim M As Double, V As Double, D As Double, dt As Double, p As Double
         Dim Vcr As Double
         Dim Vcap As Double
         Try
-            dt = S.H - 2 * S.RStop(0).C
-            dt = Math.Max(dt, S.H * 0.8)
+            dt = S.Height - 2 * S.RStop(0).CentreCoord
+            dt = Math.Max(dt, S.Height * 0.8)
             D = PI * (dt ^ 2) / 4
-            p = S.RSbot(0).Ast / D
+            p = S.RSbot(0).SteelArea / D
             M = Math.Abs(Mu) * 12
             V = Math.Abs(Vu)
-            Vcap = 3.5 * Math.Sqrt(Fcp) * S.Bf * dt
+            Vcap = 3.5 * Math.Sqrt(Fcp) * S.FlangeWidth * dt
             If M <> 0 Then
                 Vcr = (1.9 * Math.Sqrt(Fcp) + 2500 * p * (V * dt / M)) * D
             Else
@@ -4026,8 +4026,8 @@ exhand:
     ''' </summary>
     Public Function Vconc_Cap_Slab(ByRef S As ConcreteSection, ByRef Av As Double, ByRef Sv As Double,
                                    ByRef Vu As Double) As Double
-        Dim Fcp As Double = S.Fc * 1000.0 'Psi
-        Dim Fyp As Double = S.Fy * 1000.0
+        Dim Fcp As Double = S.ConcreteStrength * 1000.0 'Psi
+        Dim Fyp As Double = S.SteelYieldStrength * 1000.0
 
         Fyp = Math.Min(Fyp, 60000)
 
@@ -4037,14 +4037,14 @@ exhand:
         Dim Av_d As Double
         Try
             If Vu >= 0 Then
-                dt = S.H - S.RSbot(0).C
-                p = S.RSbot(0).Ast / (S.Bf * dt)
+                dt = S.Height - S.RSbot(0).CentreCoord
+                p = S.RSbot(0).SteelArea / (S.FlangeWidth * dt)
             Else
-                dt = S.H - S.RStop(0).C
-                p = S.RStop(0).Ast / (S.Bf * dt)
+                dt = S.Height - S.RStop(0).CentreCoord
+                p = S.RStop(0).SteelArea / (S.FlangeWidth * dt)
             End If
-            Vcap = 6 * Math.Sqrt(Fcp) * S.Bf * dt
-            Vcr = 2 * Math.Sqrt(Fcp) * S.Bf * dt
+            Vcap = 6 * Math.Sqrt(Fcp) * S.FlangeWidth * dt
+            Vcr = 2 * Math.Sqrt(Fcp) * S.FlangeWidth * dt
             'Add shear due to reinforcement
             If Sv > 0 And Av > 0 Then
                 Av_d = Av * Fyp * dt / Sv
@@ -4084,17 +4084,17 @@ exhand:
                 Sv *= UnitConvert(UN - 1).Dx / UnitConvert(0).Dx
                 Av *= UnitConvert(UN - 1).A / UnitConvert(0).A
             End If
-            Fcp = S.Fc * 1000.0 'Psi
-            Fyp = S.Fy * 1000.0
+            Fcp = S.ConcreteStrength * 1000.0 'Psi
+            Fyp = S.SteelYieldStrength * 1000.0
             If Vu >= 0 Then
-                dt = S.H - S.RSbot(0).C
-                p = S.RSbot(0).Ast / (S.Bf * dt)
+                dt = S.Height - S.RSbot(0).CentreCoord
+                p = S.RSbot(0).SteelArea / (S.FlangeWidth * dt)
             Else
-                dt = S.H - S.RStop(0).C
-                p = S.RStop(0).Ast / (S.Bf * dt)
+                dt = S.Height - S.RStop(0).CentreCoord
+                p = S.RStop(0).SteelArea / (S.FlangeWidth * dt)
             End If
-            Vcap = 6 * Math.Sqrt(Fcp) * S.Bf * dt
-            Vcr = 2 * Math.Sqrt(Fcp) * S.Bf * dt
+            Vcap = 6 * Math.Sqrt(Fcp) * S.FlangeWidth * dt
+            Vcr = 2 * Math.Sqrt(Fcp) * S.FlangeWidth * dt
             'Add shear due to reinforcement
             If Sv > 0 And Av > 0 Then
                 Av_d = Av * Fyp * dt / Sv
@@ -4122,12 +4122,12 @@ exhand:
         Dim Vcap As Double
         Dim S As ConcreteSection = New ConcreteSection(0)
         Dim Av As Double = 0.0#
-        Dim Sv As Double = SL.Sv
+        Dim Sv As Double = SL.ShearSpacingVertical
         Dim UC As UnitConversion
         'Sometimes selected rebars have 0 capacity
         Try
             ' Rv.Ast = 0.2 with Bf = 12 and Sh = 6 gives Av = 0.4.
-            Av = SL.Rv.Ast * SL.Bf / SL.Sh
+            Av = SL.Rv.Ast * SL.FlangeWidth / SL.ShearSpacingHorizontal
         Catch ex As Exception
             Av = 0.0#
         End Try
@@ -4141,19 +4141,19 @@ exhand:
                 Sv *= UnitConvert(UN - 1).Dx / UnitConvert(0).Dx
                 Av *= UnitConvert(UN - 1).A / UnitConvert(0).A
             End If
-            Fcp = S.Fc * 1000.0 'Psi
-            Fyp = S.Fy * 1000.0
+            Fcp = S.ConcreteStrength * 1000.0 'Psi
+            Fyp = S.SteelYieldStrength * 1000.0
             Fyp = Math.Min(Fyp, 60000)
 
             If Vu >= 0 Then
-                dt = S.H - S.RSbot(0).C
-                p = S.RSbot(0).Ast / (S.Bf * dt)
+                dt = S.Height - S.RSbot(0).CentreCoord
+                p = S.RSbot(0).SteelArea / (S.FlangeWidth * dt)
             Else
-                dt = S.H - S.RStop(0).C
-                p = S.RStop(0).Ast / (S.Bf * dt)
+                dt = S.Height - S.RStop(0).CentreCoord
+                p = S.RStop(0).SteelArea / (S.FlangeWidth * dt)
             End If
-            Vcap = 6 * Math.Sqrt(Fcp) * S.Bf * dt
-            Vcr = 2.0# * Math.Sqrt(Fcp) * S.Bf * dt
+            Vcap = 6 * Math.Sqrt(Fcp) * S.FlangeWidth * dt
+            Vcr = 2.0# * Math.Sqrt(Fcp) * S.FlangeWidth * dt
             'Add shear due to reinforcement
             If Sv > 0 And Av > 0 Then
                 Av_d = Av * Fyp * dt / Sv

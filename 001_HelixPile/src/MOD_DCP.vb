@@ -909,7 +909,7 @@ L0:
 
 
         Public Function GetAverageN10from_EL1_To_EL2(ByRef MyB As BoringHelpers.Boring, ByRef EL1 As Double, ByRef EL2 As Double) As Double
-            Dim ELSur As Double = MyB.MyLayers(1).EL
+            Dim ELSur As Double = MyB.Layers(1).EL
             Dim DZ As Double
             Dim N101 As Double = -1
             ' Five intervals give six samples, including both end elevations. Example: EL1 100 and

@@ -82,7 +82,7 @@ Partial Module MOD_DeepCalculator
                     If DS.CPTindex <= MyCPT.Count - 1 Then
                         ' Layer index 1 of the design section's boring gives the initial ground
                         ' elevation. The CPT depths are measured from it.
-                        Dim YgroundInit = Borings(DS.BoringIndex).MyLayers(1).EL
+                        Dim YgroundInit = Borings(DS.BoringIndex).Layers(1).EL
                         SetUp_SoilSpringStrengthsCPTbase(MyW, MyCPT(DS.CPTindex), SL_EQ, IsRad, MyI, UserSoilCode1, MyN, YgroundInit, MySoils, MyST)
                     End If
                 End If

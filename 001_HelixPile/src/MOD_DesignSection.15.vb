@@ -695,7 +695,7 @@ Partial Module MOD_DesignSection
             N = MyLay
             ' Layers are indexed from 1 to Nlayers, so slot 0 is never shifted.
             For J = 1 To N
-                B(I).MyLayers(J).EL = B(I).MyLayers(J).EL + Dz
+                B(I).Layers(J).EL = B(I).Layers(J).EL + Dz
             Next
         Next
 
@@ -711,7 +711,7 @@ Partial Module MOD_DesignSection
         N = MyLay
         ' Layers are indexed from 1 to Nlayers, so slot 0 is never shifted.
         For J = 1 To N
-            B.MyLayers(J).EL = B.MyLayers(J).EL + Dz
+            B.Layers(J).EL = B.Layers(J).EL + Dz
         Next
 
     End Sub

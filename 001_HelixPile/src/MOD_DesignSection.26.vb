@@ -649,8 +649,8 @@ Partial Module MOD_DesignSection
                 Else
                     ' Layer 0 is skipped. Any OCR above 1 recommends FEM Ko, and any exception
                     ' returns False.
-                    For i = 1 To Borings(BoringIndex).MyLayers.Count - 1
-                        If Borings(BoringIndex).MyLayers(i).OCR > 1 Then
+                    For i = 1 To Borings(BoringIndex).Layers.Count - 1
+                        If Borings(BoringIndex).Layers(i).OCR > 1 Then
                             Return True
                         End If
                     Next

@@ -99,8 +99,8 @@ Module MOD_Draw2DPlan
             If D > 0 Then
                 ' C is the ring radius and J its diameter. DrawArc takes the bounding box's
                 ' top-left corner at (Xc - C, Yc - C).
-                C = (S.H - 2 * S.RStop(0).C + S.RStop(0).R.D + S.Rv.D) / 2
-                J = S.H - 2 * S.RStop(0).C + S.RStop(0).R.D + S.Rv.D
+                C = (S.Height - 2 * S.RStop(0).CentreCoord + S.RStop(0).Bar.D + S.Rv.D) / 2
+                J = S.Height - 2 * S.RStop(0).CentreCoord + S.RStop(0).Bar.D + S.Rv.D
                 myPEN = New Pen(Color.DarkGray, D)
                 CX = Xc - C * CONVD * SCLP
                 CY = Yc - C * CONVD * SCLP
@@ -110,14 +110,14 @@ Module MOD_Draw2DPlan
         End If
 
         For I = 0 To S.RStop.GetUpperBound(0)
-            N = S.RStop(I).N
-            C = (S.H - 2 * S.RStop(I).C) / 2
+            N = S.RStop(I).Position2
+            C = (S.Height - 2 * S.RStop(I).CentreCoord) / 2
             Call CONC_COL_DetRebarXY(X, Y, N, C)
             For J = 0 To X.GetUpperBound(0)
                 CX = Xc - X(J) * CONVD * SCLP
                 CY = Yc + Y(J) * CONVD * SCLP
                 ' A bar that fails to draw is skipped so the remaining bars still appear.
-                Try : Draw_Rebar(g, S.RStop(I).R, CX, CY, SCLR, Color.Black) : Catch : End Try
+                Try : Draw_Rebar(g, S.RStop(I).Bar, CX, CY, SCLR, Color.Black) : Catch : End Try
             Next
         Next
     End Sub
@@ -773,14 +773,14 @@ Module MOD_Draw2DPlan
         '*** DETERMINE THE TRUE BEAM WIDTH WITH BETA
         If (BETA = 90) Then
             'WE ARE LOOKING AT THE WEAK AXIS
-            cW = MyBM.H : TW = MyBM.H - 2 * MyBM.Tf
+            cW = MyBM.Height : TW = MyBM.Height - 2 * MyBM.FlangeThickness
             MyPEN.DashStyle = Drawing2D.DashStyle.Solid
         ElseIf (BETA = 0) Then
-            cW = MyBM.Bf : TW = MyBM.Tw
+            cW = MyBM.FlangeWidth : TW = MyBM.WebThickness
             MyPEN.DashStyle = Drawing2D.DashStyle.Dash
         Else
-            cW = MyBM.H * Math.Abs(Math.Sin(BETArad)) + MyBM.Bf * Math.Abs(Math.Cos(BETArad))
-            TW = cW - 2 * MyBM.Tw
+            cW = MyBM.Height * Math.Abs(Math.Sin(BETArad)) + MyBM.FlangeWidth * Math.Abs(Math.Cos(BETArad))
+            TW = cW - 2 * MyBM.WebThickness
             MyPEN.DashStyle = Drawing2D.DashStyle.Dash
         End If
 

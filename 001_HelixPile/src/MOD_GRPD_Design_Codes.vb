@@ -26,7 +26,7 @@ Module MOD_GRPD_Design_Codes
             Dim dv As Double = SEC.Return_Dv(OptLookAtBot)
 
             Return Return_Vf_LRFD_DET(M, PHI_MAT, SEC, MyI, OptLookAtBot,
-                                      myxml, dv, Asw, SEC.Rv, SEC.Sv)
+                                      myxml, dv, Asw, SEC.Rv, SEC.ShearSpacingVertical)
         End Function
         Public Shared Function Return_Vf_LRFD_DET(ByRef M As GFRP_Material, ByRef PHI_MAT As Double,
                                                   ByRef SEC As ConcreteSection, ByRef MyI As ProjectInformation, ByVal OptLookAtBot As Boolean,
@@ -39,7 +39,7 @@ Module MOD_GRPD_Design_Codes
             If SEC.Type = ConcSectionTypes.Round_Column Or SEC.Type = ConcSectionTypes.Round_Spiral_Column Or SEC.Type = ConcSectionTypes.Square_Column Then
                 ' Column ties take the bend radius as half the core width inside the cover. For
                 ' example, H = 24, c = 3 and Db = 0.5 give 0.5*(24 - 6 - 0.5) = 8.75.
-                rbent = 0.5 * (SEC.H - 2.0# * SEC.RStop(0).C - Rv.D)
+                rbent = 0.5 * (SEC.Height - 2.0# * SEC.RStop(0).CentreCoord - Rv.D)
                 Call myxml.Add_SimpleEqual("r", "bent", "0.5(D - 2 c - Dbar) =" & Math.Round(rbent, MyI.RoundDX), MyI.UnitD)
                 COounts_As_Col_Tie = True
             Else
@@ -109,7 +109,7 @@ Module MOD_GRPD_Design_Codes
             Dim rbent As Double = 3.0# * Rv.D
 
             If SEC.Type = ConcSectionTypes.Round_Column Or SEC.Type = ConcSectionTypes.Round_Spiral_Column Or SEC.Type = ConcSectionTypes.Square_Column Then
-                rbent = 0.5 * (SEC.H - 2.0# * SEC.RStop(0).C - Rv.D)
+                rbent = 0.5 * (SEC.Height - 2.0# * SEC.RStop(0).CentreCoord - Rv.D)
             Else
                 Dim MinD As Double = 1.0#
                 If MyI.UnitSystem > 1 Then
@@ -165,25 +165,25 @@ Module MOD_GRPD_Design_Codes
 
             Select Case C.Type
                 Case ConcSectionTypes.Round_Column
-                    ReturnConcreteShearArea = C.H * dv
-                    MyXML.Add_TwoParameterMultiply("Area for shear A", "vc", "d", "v", "Diam", "", Math.Round(ReturnConcreteShearArea, Myi.RoundA), Myi.UnitA, Math.Round(dv, 3), Math.Round(C.H, 3))
+                    ReturnConcreteShearArea = C.Height * dv
+                    MyXML.Add_TwoParameterMultiply("Area for shear A", "vc", "d", "v", "Diam", "", Math.Round(ReturnConcreteShearArea, Myi.RoundA), Myi.UnitA, Math.Round(dv, 3), Math.Round(C.Height, 3))
                 Case ConcSectionTypes.Round_Spiral_Column
 
-                    ReturnConcreteShearArea = (Math.PI * ((C.H ^ 2) - (((C.H - C.Dinside) ^ 2)))) / 4
+                    ReturnConcreteShearArea = (Math.PI * ((C.Height ^ 2) - (((C.Height - C.Dinside) ^ 2)))) / 4
                     MyXML.Add_TwoParameterLastParenthesesPower("Area for shear A", "vc", "0.25 " & GREEK_PI, "", "(Diam-Di)", "", "2", Math.Round(ReturnConcreteShearArea, Myi.RoundA), Myi.UnitA)
 
                 Case ConcSectionTypes.Square_Column
                     ' Square columns use 0.9 times 8 H cos(pi/16) H sin(pi/16), about 1.378 H^2
                     ' (793.5 for H = 24), and write no report line.
-                    ReturnConcreteShearArea = 8 * (1 * C.H * Math.Cos(Math.PI / 16) * C.H * Math.Sin(Math.PI / 16)) * 0.9
+                    ReturnConcreteShearArea = 8 * (1 * C.Height * Math.Cos(Math.PI / 16) * C.Height * Math.Sin(Math.PI / 16)) * 0.9
                 Case Else
                     ' Across X both covers come off the width; otherwise a single cover comes off
                     ' the depth.
                     If LookAtX = False Then
-                        ReturnConcreteShearArea = C.Tw * (C.H - C.RStop(0).C)
+                        ReturnConcreteShearArea = C.WebThickness * (C.Height - C.RStop(0).CentreCoord)
                         MyXML.Add_ThreeParameterMerge("Area for shear A", "vc", "B", "", "", "", "(", "H", "", "", "-", "c", "", "", ")", Math.Round(ReturnConcreteShearArea, Myi.RoundA), Myi.UnitA)
                     Else
-                        ReturnConcreteShearArea = C.H * (C.Tw - 2 * C.RStop(0).C)
+                        ReturnConcreteShearArea = C.Height * (C.WebThickness - 2 * C.RStop(0).CentreCoord)
                         MyXML.Add_ThreeParameterMerge("Area for shear A", "vc", "H", "", "", "", "(", "B", "", "", "-", "c", "", "", ")", Math.Round(ReturnConcreteShearArea, Myi.RoundA), Myi.UnitA)
                     End If
             End Select
@@ -325,7 +325,7 @@ Module MOD_GRPD_Design_Codes
             End If
 
             ' H exactly at the limit takes the larger size.
-            If C.H < MAXDIAM Then Return DBARMIN
+            If C.Height < MAXDIAM Then Return DBARMIN
 
             Return DBARMAX
         End Function
@@ -344,23 +344,23 @@ Module MOD_GRPD_Design_Codes
             'Af=max{(0.24*sqrt(f'c)*bw*s)/ffv), (0.05*bw*s)/ffv  ) 'in^2
             ' Pg 9-158
 
-            Dim bw As Double = c.Bf
+            Dim bw As Double = c.FlangeWidth
             ' Section types not listed keep the flange width Bf.
             Select Case c.Type
                 Case ConcSectionTypes.Round_Column
-                    bw = c.H
+                    bw = c.Height
                 Case ConcSectionTypes.Round_Spiral_Column
-                    bw = c.H
+                    bw = c.Height
                 Case ConcSectionTypes.Square_Column
-                    bw = c.H
+                    bw = c.Height
 
                 Case ConcSectionTypes.Rectangle
-                    bw = c.Tw
+                    bw = c.WebThickness
                 Case ConcSectionTypes.T
-                    bw = c.Tw
+                    bw = c.WebThickness
             End Select
-            Dim fc As Double = c.Fc
-            Dim S As Double = c.Sv
+            Dim fc As Double = c.ConcreteStrength
+            Dim S As Double = c.ShearSpacingVertical
             Dim Fy As Double = M.GetFy(c.Rv.D)
             Dim Minff1 As Double
             Dim Minff2 As Double
@@ -403,20 +403,20 @@ Module MOD_GRPD_Design_Codes
             Dim Min30 As Double
             Dim OTHER As Double
             Dim MyC As UnitConversion
-            Min15 = c.H
+            Min15 = c.Height
             Min30 = 12.0#
             ' For example, a rectangle with H = 24 and dv = 20 gives min(24, 12, 5) = 5.
             OTHER = c.Return_Dv(True) / 4
             Select Case c.Type
                 Case ConcSectionTypes.T, ConcSectionTypes.W, ConcSectionTypes.Box
-                    Min15 = Math.Min(Min15, c.Tw)
-                    Min15 = Math.Min(Min15, c.Tf)
+                    Min15 = Math.Min(Min15, c.WebThickness)
+                    Min15 = Math.Min(Min15, c.FlangeThickness)
                 Case ConcSectionTypes.Round_Column, ConcSectionTypes.Round_Spiral_Column, ConcSectionTypes.Square_Column
                     'Spiral or tie reinf
                     ' A816 TABLE 5 pg 9-136
                     If c.IsSpiral = True Then
                         Min30 = 6.0#
-                        OTHER = c.RStop(0).R / 2					'if spiral r/2
+                        OTHER = c.RStop(0).Bar / 2					'if spiral r/2
                     End If
             End Select
 

@@ -282,11 +282,11 @@ Partial Module MOD_Helical
                     MyPlates(I - 1).Shape = 0
                     X1 = Me.X - Me.Lexternal * Math.Cos(m) * XT
                     Z1 = Me.Z - Me.Lexternal * Math.Sin(m)
-                    MyPlates(I - 1).D = H.RC.H
+                    MyPlates(I - 1).D = H.RC.Height
                     MyPlates(I - 1).Pitch = 0.0#
                     MyPlates(I - 1).T = 0.001
-                    MyPlates(I - 1).B = H.RC.H
-                    MyPlates(I - 1).Bext = H.RC.H
+                    MyPlates(I - 1).B = H.RC.Height
+                    MyPlates(I - 1).Bext = H.RC.Height
                     MyPlates(I - 1).X = X1
                     MyPlates(I - 1).Z = Z1
                     MyPlates(I - 1).IsVirtualPlate = True

@@ -49,11 +49,11 @@ Partial Module MOD_Helical
                     If OptIncludeAeff Then Sp *= Math.Max(HA.Settlement_Aeffect / 100, 0.001)
                 Else
                     If H.HasExternalRC = True AndAlso Lpos <= Lexternal Then
-                        Dim ExtRC As Double = H.RC.A - H.A
+                        Dim ExtRC As Double = H.RC.Area - H.A
                         'there is no extra reinforcement area, extra assigned to the grout area all the same (pessimistic)
                         If Lpos < LrcONLY And LrcONLY > 0 Then
                             Sp = 0
-                            ExtRC = H.RC.A
+                            ExtRC = H.RC.Area
                         End If
                         Dim RCBarArea As Double = H.RC.ReturnTotalLongBarArea
                         ' This is a transformed section: concrete area times concrete E plus bar

@@ -268,10 +268,10 @@ L0:
             ' does not update it.
             PerimeterUser = Dp * Math.PI
             RC = New ConcreteSection(1)
-            RC.H = 24
+            RC.Height = 24
             ' Circle area for the default 24 diameter: π × 576 / 4 ≈ 452.39.
-            RC.A = Math.PI * (RC.H ^ 2) / 4
-            RC.Ixx = PipeI(RC.H, RC.H / 2, 4)
+            RC.Area = Math.PI * (RC.Height ^ 2) / 4
+            RC.MomentOfInertiaX = PipeI(RC.Height, RC.Height / 2, 4)
             RC.Name = "CIDH"
             RC.ConcMatIndex = 0
             RC.RebarMatIndex = 0

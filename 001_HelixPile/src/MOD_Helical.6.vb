@@ -328,7 +328,7 @@ err1:
                 ExternalPipePath = SetCircularNodePath(Rp, offSetX, offsetY, True)
 
             ElseIf HasExternalRC = True Then
-                Rp = RC.H * 0.5 * convDX
+                Rp = RC.Height * 0.5 * convDX
                 'exteranl pipe
                 ExternalPipePath = SetCircularNodePath(Rp, offSetX, offsetY, True)
 

@@ -79,7 +79,7 @@ Partial Module MOD_ImportDingo
             ' With no ground level in the file, the pile top takes the elevation of the boring's
             ' layer at index 1.
             If p.GroundLevel Is Nothing Then
-                o.MyPile.Z = b.MyLayers(1).EL
+                o.MyPile.Z = b.Layers(1).EL
 
             Else
                 o.MyPile.Z = p.GroundLevel
@@ -148,7 +148,7 @@ Partial Module MOD_ImportDingo
                             ' Steel sections never reach the grade lookup below.
                             If sb.Type = 1 Then
                                 If hasInternalConcrete Then
-                                    cs.H = sb.D - 2 * sb.tP
+                                    cs.Height = sb.D - 2 * sb.tP
                                     cs.SteelSecHasConc = True
                                 End If
                             End If
@@ -167,9 +167,9 @@ Partial Module MOD_ImportDingo
                                 End If
 
                             End If
-                            cs.H = p.Dimension * 100
+                            cs.Height = p.Dimension * 100
                             cs.Type = secType
-                            cs.Sv = 15
+                            cs.ShearSpacingVertical = 15
                             cs.Rv = Rebars(2)
                             ' Any positive wall thickness turns the section into hollow type 7,
                             ' whatever shape was set. For example, H = 60 and a 0.1 m wall give
@@ -179,9 +179,9 @@ Partial Module MOD_ImportDingo
                                     Dim wt As Double = p.WallThickness * 100
                                     If wt > 0 Then
                                         secType = 7
-                                        cs.Tw = wt
-                                        cs.Tf = wt
-                                        cs.Dinside = cs.H - 2 * wt
+                                        cs.WebThickness = wt
+                                        cs.FlangeThickness = wt
+                                        cs.Dinside = cs.Height - 2 * wt
 
                                     End If
                                 Catch ex As Exception
@@ -193,12 +193,12 @@ Partial Module MOD_ImportDingo
                             Select Case secType
                                 Case 4, 8
                                     '3. Solid circular sections
-                                    cs.Name = GREEK_PHI & Math.Round(cs.H * 10, 1)
+                                    cs.Name = GREEK_PHI & Math.Round(cs.Height * 10, 1)
 
-                                    cs.RStop(0).N = 8
-                                    cs.RStop(0).C = 10
+                                    cs.RStop(0).Position2 = 8
+                                    cs.RStop(0).CentreCoord = 10
 
-                                    cs.RStop(0).R = Rebars(8)
+                                    cs.RStop(0).Bar = Rebars(8)
                                     cs.Type = secType
 
                                     If p.Material.ToLower.Contains("gewi thread bar") Then
@@ -228,32 +228,32 @@ Partial Module MOD_ImportDingo
 
 
                                 Case 7
-                                    cs.Name = GREEK_PHI & Math.Round(cs.H * 10, 1)
+                                    cs.Name = GREEK_PHI & Math.Round(cs.Height * 10, 1)
 
-                                    cs.RStop(0).N = 8
-                                    cs.RStop(0).C = 10
+                                    cs.RStop(0).Position2 = 8
+                                    cs.RStop(0).CentreCoord = 10
 
-                                    cs.RStop(0).R = Rebars(8)
+                                    cs.RStop(0).Bar = Rebars(8)
                                     cs.Type = secType
 
                                 ' Rectangular: 4 bars top and 4 bottom at cover 10. For example,
                                 ' 0.36 m by 0.36 m gives RE360x360.
                                 Case Else
-                                    cs.Bf = p.BaseDimension * 100
-                                    cs.Tw = p.BaseDimension * 100
+                                    cs.FlangeWidth = p.BaseDimension * 100
+                                    cs.WebThickness = p.BaseDimension * 100
 
-                                    cs.Name = "RE" & Math.Round(cs.H * 10, 1) & "x" & Math.Round(cs.Bf * 10, 1)
+                                    cs.Name = "RE" & Math.Round(cs.Height * 10, 1) & "x" & Math.Round(cs.FlangeWidth * 10, 1)
 
-                                    cs.RStop(0).N = 4
-                                    cs.RStop(0).C = 10
+                                    cs.RStop(0).Position2 = 4
+                                    cs.RStop(0).CentreCoord = 10
 
-                                    cs.RStop(0).R = Rebars(8)
+                                    cs.RStop(0).Bar = Rebars(8)
 
 
-                                    cs.RSbot(0).N = 4
-                                    cs.RSbot(0).C = 10
+                                    cs.RSbot(0).Position2 = 4
+                                    cs.RSbot(0).CentreCoord = 10
 
-                                    cs.RSbot(0).R = Rebars(8)
+                                    cs.RSbot(0).Bar = Rebars(8)
                                     cs.Type = 0
                             End Select
 
@@ -382,7 +382,7 @@ Partial Module MOD_ImportDingo
                             End If
                             ' Must run after all geometry and reinforcement are set, since both
                             ' areas derive from them.
-                            cs.A = cs.ReturnGrossConcreteArea
+                            cs.Area = cs.ReturnGrossConcreteArea
                             cs.SetReinforcementLayerAreas()
                     End Select
 

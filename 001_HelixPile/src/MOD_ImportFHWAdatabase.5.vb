@@ -48,9 +48,9 @@ Partial Module MOD_ImportFHWAdatabase
                         ' base.
                         drillSection.Copy(drillSection2)
                         drillSection2.Name = "Expanded base " & drillSection.Name
-                        drillSection2.H = drillSection2.H * 2.75
-                        drillSection2.H = Math.Round(drillSection2.H, 3)
-                        drillSection2.A = drillSection2.ReturnGrossConcreteArea(0)
+                        drillSection2.Height = drillSection2.Height * 2.75
+                        drillSection2.Height = Math.Round(drillSection2.Height, 3)
+                        drillSection2.Area = drillSection2.ReturnGrossConcreteArea(0)
                         sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(drillSection2))
                     End If
                 Case "SP"
@@ -75,7 +75,7 @@ Partial Module MOD_ImportFHWAdatabase
                         cmpSection.SteelSecHasConc = True
                         ' The fill width is the inner diameter. Example: D 12 and tP 0.25 give
                         ' 11.5.
-                        cmpSection.H = cmpSection.SteelBMS(0).BM.D - 2 * cmpSection.SteelBMS(0).BM.tP
+                        cmpSection.Height = cmpSection.SteelBMS(0).BM.D - 2 * cmpSection.SteelBMS(0).BM.tP
                         sections.Add(InterfaceAdditionalFunctions.addConcreteSectiontoNonhelical(cmpSection))
                     End If
                 Case "M"
@@ -122,7 +122,7 @@ Partial Module MOD_ImportFHWAdatabase
                 If sec.Type = 4 Then
                     ' Type 4 sections match when H, rounded to 3 decimals, equals 2.75 times the
                     ' base H. Example: base 2.0 matches 5.5.
-                    If Math.Round(sec.H, 3) = Math.Round(cbase.H * 2.75, 3) Then Return tmpindex
+                    If Math.Round(sec.Height, 3) = Math.Round(cbase.Height * 2.75, 3) Then Return tmpindex
                 End If
             Catch ex As Exception
             End Try

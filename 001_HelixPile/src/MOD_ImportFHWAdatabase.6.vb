@@ -210,7 +210,7 @@ Partial Module MOD_ImportFHWAdatabase
 
                 ' Remove boring if multiple matches and it's a weak boring
                 If borIndexFromName.Count > 1 Then
-                    If borings(borIndexFromName(0)).MyLayers.Count <= 2 Then
+                    If borings(borIndexFromName(0)).Layers.Count <= 2 Then
                         borings.RemoveAt(borIndexFromName(0))
                         ds.BoringIndex -= 1
                         assignment.BoringIndex -= 1

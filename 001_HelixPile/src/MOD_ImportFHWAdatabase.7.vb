@@ -135,7 +135,7 @@ Partial Module MOD_ImportFHWAdatabase
             If isConcreteFilled Then
                 ' For example, a D of 32.39 cm and a tP of 1.27 cm leave 29.85 cm for the concrete
                 ' core.
-                section.H = steelBeam.D - 2 * steelBeam.tP  ' Inner diameter for concrete area
+                section.Height = steelBeam.D - 2 * steelBeam.tP  ' Inner diameter for concrete area
                 section.SteelSecHasConc = True
 
                 ' Set concrete properties for filled pipe
@@ -195,17 +195,17 @@ Partial Module MOD_ImportFHWAdatabase
             End If
 
             ' Set section properties
-            section.H = shaftDiameter  ' Diameter in cm
+            section.Height = shaftDiameter  ' Diameter in cm
             section.Type = 4  ' Drilled Shaft
             ' A 90 cm shaft gets GREEK_PHI followed by "900mm". CreateAugerCastSection replaces
             ' that GREEK_PHI prefix, so it must stay at the front of the name.
             section.Name = $"{Mod_Math.GREEK_PHI}{shaftDiameter * 10:F0}mm"  ' Name with diameter in mm
 
             ' Set default reinforcing
-            section.RStop(0).N = 8
-            section.RStop(0).C = 9
-            section.RStop(0).R = Rebars(8)
-            section.Sv = 15
+            section.RStop(0).Position2 = 8
+            section.RStop(0).CentreCoord = 9
+            section.RStop(0).Bar = Rebars(8)
+            section.ShearSpacingVertical = 15
             section.Rv = Rebars(2)
 
 
@@ -220,14 +220,14 @@ Partial Module MOD_ImportFHWAdatabase
                     "tbl_DescriptionDrilledShaft", "dbl_ReinforcementTotalXArea")
 
                     If rebarArea.HasValue AndAlso rebarArea.Value > 0 Then
-                        Dim rebarAreaOneBar As Double = section.RStop(0).R.Ast
+                        Dim rebarAreaOneBar As Double = section.RStop(0).Bar.Ast
                         If rebarAreaOneBar > 0 Then
                             ' CInt rounds to the nearest whole bar (ties to even), and the count
                             ' is kept within 4 to 20. For example, a total area of 60 over a bar
                             ' area of 5.1 is 11.76, which gives 12 bars. The one-bar area comes
                             ' from Rebars(8) assigned above, so this must stay after that
                             ' assignment.
-                            section.RStop(0).N = Math.Max(4, Math.Min(20, CInt(rebarArea.Value / rebarAreaOneBar)))
+                            section.RStop(0).Position2 = Math.Max(4, Math.Min(20, CInt(rebarArea.Value / rebarAreaOneBar)))
                         End If
 
                     End If
@@ -247,7 +247,7 @@ Partial Module MOD_ImportFHWAdatabase
             End If
 
             ' Set section A
-            section.A = section.ReturnGrossConcreteArea(0)
+            section.Area = section.ReturnGrossConcreteArea(0)
             ' Runs after the bar count is final, so the layer areas match the count chosen from
             ' the data.
             section.SetReinforcementLayerAreas()
@@ -277,7 +277,7 @@ Partial Module MOD_ImportFHWAdatabase
             section.Name = replaceThisByGreekPhiSign
 
             ' Auger cast piles typically have less reinforcement than bored piles
-            section.RStop(0).N = Math.Max(4, section.RStop(0).N \ 2)  ' Use half the usual bars
+            section.RStop(0).Position2 = Math.Max(4, section.RStop(0).Position2 \ 2)  ' Use half the usual bars
         End If
 
         ' The bar count is halved with integer division and kept at 4 or more, e.g. 12 bars become
@@ -406,18 +406,18 @@ Partial Module MOD_ImportFHWAdatabase
             Dim section As New ConcreteSection(0)
 
             ' Set section properties
-            section.H = diameter  ' Diameter in cm
+            section.Height = diameter  ' Diameter in cm
             section.Type = 10  ' Timber
             section.Name = sectionName
 
             section.ConcMatIndex = 0
-            section.RStop(0).N = 0
-            section.RSbot(0).N = 0
-            section.Sv = 0
+            section.RStop(0).Position2 = 0
+            section.RSbot(0).Position2 = 0
+            section.ShearSpacingVertical = 0
             section.Rv = Rebars(0)
 
             '------- Timber properties
-            section.A = (diameter ^ 2) * Math.PI / 4
+            section.Area = (diameter ^ 2) * Math.PI / 4
             ' Every timber section points at Timber(0), and ModifyTimberForTimber rewrites that
             ' entry on each call, so the last foundation processed sets the material for all of
             ' them. The area above is πd²/4, e.g. 30 cm gives 706.9 cm².
@@ -710,7 +710,7 @@ Partial Module MOD_ImportFHWAdatabase
             section.Type = 9  ' SteelPipe (filled)
 
             ' Monotubes are typically concrete-filled
-            section.H = steelBeam.D - 2 * steelBeam.tP  ' Inner diameter for concrete area
+            section.Height = steelBeam.D - 2 * steelBeam.tP  ' Inner diameter for concrete area
             ' Monotube segments are always treated as filled. For example, a 35.56 cm outer
             ' diameter and a 0.376 cm wall leave a 34.808 cm core.
             section.SteelSecHasConc = True

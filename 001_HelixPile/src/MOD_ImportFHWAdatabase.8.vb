@@ -118,26 +118,26 @@ Partial Module MOD_ImportFHWAdatabase
             End If
             ' Height, width and web are all set to the side length, so the section is a solid
             ' square. The name below is in mm: 35.6 cm gives "SQ356mm".
-            myConc.H = sideLength
+            myConc.Height = sideLength
             myConc.Type = SectionShape.HSS
-            myConc.Bf = sideLength   ' Square section: width = height
-            myConc.Tw = sideLength
+            myConc.FlangeWidth = sideLength   ' Square section: width = height
+            myConc.WebThickness = sideLength
 
 
             ' Set section dimensions
             myConc.Name = $"SQ{sideLength * 10:F0}mm"
 
             ' Reinforcement configuration for square sections
-            myConc.RStop(0).N = 4 ' 4 corner bars for square section
-            myConc.RStop(0).C = 7.5 ' 7.5 cm cover
-            myConc.RStop(0).R = Rebars(8)
+            myConc.RStop(0).Position2 = 4 ' 4 corner bars for square section
+            myConc.RStop(0).CentreCoord = 7.5 ' 7.5 cm cover
+            myConc.RStop(0).Bar = Rebars(8)
 
-            myConc.RSbot(0).N = 4 ' Same as top
-            myConc.RSbot(0).C = 7.5
-            myConc.RSbot(0).R = Rebars(8)
+            myConc.RSbot(0).Position2 = 4 ' Same as top
+            myConc.RSbot(0).CentreCoord = 7.5
+            myConc.RSbot(0).Bar = Rebars(8)
 
             ' Add transverse reinforcement (spirals/ties)
-            myConc.Sv = 20 ' 20 cm spacing
+            myConc.ShearSpacingVertical = 20 ' 20 cm spacing
             myConc.Rv = Rebars(2) ' Spiral bars
 
             ' The material is set before the rebar data is read. This call may advance iConc.
@@ -148,14 +148,14 @@ Partial Module MOD_ImportFHWAdatabase
                 If foundation.SectionProperties.ContainsKey("ReinforcementTotalXArea") Then
                     Dim totalArea As Double? = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(CDbl(foundation.SectionProperties("ReinforcementTotalXArea")), "tbl_DescriptionPolyconcrete", "dbl_ReinforcementTotalXArea")
                     If totalArea.HasValue AndAlso totalArea.Value > 0 Then
-                        Dim barArea As Double = myConc.RStop(0).R.Ast
+                        Dim barArea As Double = myConc.RStop(0).Bar.Ast
                         If barArea > 0 Then
                             ' The bar count is rounded by CInt and clamped to 4..20. The top layer
                             ' gets the smaller half of an odd total: 7 bars gives 3 top and 4
                             ' bottom.
                             Dim totalBars As Integer = Math.Max(4, Math.Min(20, CInt(totalArea.Value / barArea)))
-                            myConc.RStop(0).N = totalBars \ 2
-                            myConc.RSbot(0).N = totalBars - myConc.RStop(0).N
+                            myConc.RStop(0).Position2 = totalBars \ 2
+                            myConc.RSbot(0).Position2 = totalBars - myConc.RStop(0).Position2
                             Console.WriteLine($"Set reinforcement from total area: {totalBars} total bars")
                         End If
                     End If
@@ -172,7 +172,7 @@ Partial Module MOD_ImportFHWAdatabase
             End If
 
             ' Calculate section properties
-            myConc.A = myConc.ReturnGrossConcreteArea()
+            myConc.Area = myConc.ReturnGrossConcreteArea()
             myConc.SetReinforcementLayerAreas()
             Return myConc
 
@@ -268,7 +268,7 @@ Partial Module MOD_ImportFHWAdatabase
             myConc.Type = SectionShape.OCT_Pipe ' Use available type for octagonal
             ' The area is computed again because the gross area depends on the shape type that was
             ' just changed.
-            myConc.A = myConc.ReturnGrossConcreteArea()
+            myConc.Area = myConc.ReturnGrossConcreteArea()
         Catch ex As Exception
         End Try
         Return myConc
@@ -317,7 +317,7 @@ Partial Module MOD_ImportFHWAdatabase
                     End If
                 End If
             End If
-            myConc.H = outerDiameter
+            myConc.Height = outerDiameter
             ' The bore is never smaller than 10% of the outer diameter. A 90 cm pile with a 9 cm
             ' wall gives 72 cm, while a 50 cm wall would still give 9 cm.
             myConc.Dinside = Math.Max(outerDiameter - 2 * wallThickness, 0.1 * outerDiameter)
@@ -327,12 +327,12 @@ Partial Module MOD_ImportFHWAdatabase
             myConc.Name = $"{GREEK_PHI}{outerDiameter * 10:F0}mm"
 
             ' Reinforcement configuration for pipe pile
-            myConc.RStop(0).N = 8 ' 8 bars
-            myConc.RStop(0).C = 9 ' 9 cm cover
-            myConc.RStop(0).R = Rebars(8)
+            myConc.RStop(0).Position2 = 8 ' 8 bars
+            myConc.RStop(0).CentreCoord = 9 ' 9 cm cover
+            myConc.RStop(0).Bar = Rebars(8)
 
             ' Add transverse reinforcement (spirals/ties)
-            myConc.Sv = 15 ' 15 cm spacing
+            myConc.ShearSpacingVertical = 15 ' 15 cm spacing
             myConc.Rv = Rebars(2) ' Spiral bars
 
             myConc.ConcMatIndex = SetFHWAConcreteMaterialFixed(foundation, iConc)
@@ -342,11 +342,11 @@ Partial Module MOD_ImportFHWAdatabase
                     Dim totalArea As Double? = FHWAUnitConverter.ConvertFHWAFieldToDeepFND(CDbl(foundation.SectionProperties("ReinforcementTotalXArea")), "tbl_DescriptionDrilledShaft", "dbl_ReinforcementTotalXArea")
                     If totalArea.HasValue AndAlso totalArea.Value > 0 Then
                         ' Get the area of the main bar size
-                        Dim barArea As Double = myConc.RStop(0).R.Ast
+                        Dim barArea As Double = myConc.RStop(0).Bar.Ast
                         If barArea > 0 Then
                             ' Only the top layer count is replaced here, rounded by CInt and
                             ' clamped to 4..20.
-                            myConc.RStop(0).N = Math.Max(4, Math.Min(20, CInt(totalArea.Value / barArea)))
+                            myConc.RStop(0).Position2 = Math.Max(4, Math.Min(20, CInt(totalArea.Value / barArea)))
                         End If
                     End If
                 End If
@@ -360,7 +360,7 @@ Partial Module MOD_ImportFHWAdatabase
 
             End If
             ' Calculate section properties
-            myConc.A = myConc.ReturnGrossConcreteArea()
+            myConc.Area = myConc.ReturnGrossConcreteArea()
             myConc.SetReinforcementLayerAreas()
             Return myConc
 
@@ -426,7 +426,7 @@ Partial Module MOD_ImportFHWAdatabase
                 ' Configure concrete infill if applicable
                 myConc.SteelSecHasConc = concreteFilled
                 ' The infill height is the inner diameter: 40.64 − 2·2.5 = 35.64.
-                myConc.H = sectionDiameter - 2 * sectionThickness ' Inner diameter for concrete infill
+                myConc.Height = sectionDiameter - 2 * sectionThickness ' Inner diameter for concrete infill
                 ' Create steel beam position (simplified for FHWA section)
                 Dim mySTZxy As MOD_ConcreteSections.PositionedSteelBeam = Nothing
                 mySTZxy.BM = mySteel
@@ -465,11 +465,11 @@ Partial Module MOD_ImportFHWAdatabase
 
                 ' Auger cast piles typically have different reinforcement patterns
                 ' Usually fewer but larger bars or different spacing
-                myConc.RStop(0).N = Math.Max(4, myConc.RStop(0).N \ 2)
-                myConc.RStop(0).C = 0.05
+                myConc.RStop(0).Position2 = Math.Max(4, myConc.RStop(0).Position2 \ 2)
+                myConc.RStop(0).CentreCoord = 0.05
                 ' Check for large bar size
                 If Rebars.Length > 6 Then
-                    myConc.RStop(0).R = Rebars(6) ' Larger bar size
+                    myConc.RStop(0).Bar = Rebars(6) ' Larger bar size
                 End If
 
                 Console.WriteLine($"Created auger cast section: {myConc.Name}")

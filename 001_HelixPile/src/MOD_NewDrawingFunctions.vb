@@ -1688,7 +1688,7 @@ Module MOD_NewDrawingFunctions
                         Qlength = Math.Max(Qlength, ModMain.HelicalAnchors(MySP.Index).ExternalPipe.Dp)
                     End If
                     If ModMain.HelicalAnchors(MySP.Index).HasExternalRC Then
-                        Qlength = Math.Max(Qlength, ModMain.HelicalAnchors(MySP.Index).RC.H)
+                        Qlength = Math.Max(Qlength, ModMain.HelicalAnchors(MySP.Index).RC.Height)
                     Else
 
                     End If

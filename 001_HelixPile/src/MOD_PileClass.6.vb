@@ -69,7 +69,7 @@ Partial Module MOD_PileClass
 
                 ' A wall thickness of half the diameter fills the ring to the centre, so the
                 ' concrete is drawn as a solid cylinder.
-                graphicObjects.Add(FunDrawPipe(myanchor.RC.H * GeneralInfo.ConvDX, myanchor.RC.H * 0.5 * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, 0, ze, wireOffset))
+                graphicObjects.Add(FunDrawPipe(myanchor.RC.Height * GeneralInfo.ConvDX, myanchor.RC.Height * 0.5 * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, 0, ze, wireOffset))
             End If
             ' draw the plates
             Dim dl, lprogr As Double
@@ -149,7 +149,7 @@ Partial Module MOD_PileClass
                 'draw external grout
                 Dim ze = MyPile.Lexternal
 
-                graphicObjects.Add(FunDrawPipeDeformed(istg, scale, myanchor.RC.H * GeneralInfo.ConvDX, myanchor.RC.H * 0.5 * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, 0, ze, rot))
+                graphicObjects.Add(FunDrawPipeDeformed(istg, scale, myanchor.RC.Height * GeneralInfo.ConvDX, myanchor.RC.Height * 0.5 * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, 0, ze, rot))
             End If
             ' draw the plates
             Dim dl, lprogr As Double

@@ -248,7 +248,7 @@ Partial Module MOD_PileClass
                 Dim zcFinalExtRC As Double
                 zcFinalExtRC = MyPile.Lexternal
                 ' The wall thickness is half of H, so the concrete is drawn as a solid cylinder.
-                drawPipe(Anchor.RC.H * GeneralInfo.ConvDX, Anchor.RC.H * 0.5 * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, zcFinalExtRC, wireOffset)
+                drawPipe(Anchor.RC.Height * GeneralInfo.ConvDX, Anchor.RC.Height * 0.5 * GeneralInfo.ConvDX, Color.LightGray, xc, yc, zc, zcFinalExtRC, wireOffset)
             End If
 
             For i = 0 To Anchor.MyPlates.Count - 1

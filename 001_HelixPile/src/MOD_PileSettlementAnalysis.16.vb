@@ -26,7 +26,7 @@ Partial Module MOD_PileSettlementAnalysis
                     ' Distances run from the first stress point, so the external RC covers the
                     ' stretch from the start to LeXTERNAL.
                     If l <= HP.LeXTERNAL Then
-                        ans = Math.Max(ans, H.RC.H * DS.ProjectInfo.ConvDX)
+                        ans = Math.Max(ans, H.RC.Height * DS.ProjectInfo.ConvDX)
                     End If
                 End If
             End If
@@ -169,11 +169,11 @@ Partial Module MOD_PileSettlementAnalysis
 
             If H.HasExternalRC Then
                 If l <= HP.LeXTERNAL Then
-                    ShaftDIAMETER = H.RC.H
+                    ShaftDIAMETER = H.RC.Height
                     ' This overrides rather than takes a maximum, and it runs after the pipe, so
                     ' an external RC sets the perimeter within LeXTERNAL whatever came before.
                     ' Unlike the diameter method, no option gates it.
-                    ans = H.RC.H * Math.PI * DS.ProjectInfo.ConvDX
+                    ans = H.RC.Height * Math.PI * DS.ProjectInfo.ConvDX
                 End If
             End If
 
@@ -262,11 +262,11 @@ Partial Module MOD_PileSettlementAnalysis
                 If CS IsNot Nothing Then
                     Select Case CS.Type
                         Case CONCRETESECTIONTYPE.SQUARE
-                            Hs.Add(CS.Bf * MyI.ConvDX)
-                            Bs.Add(CS.H * MyI.ConvDX)
+                            Hs.Add(CS.FlangeWidth * MyI.ConvDX)
+                            Bs.Add(CS.Height * MyI.ConvDX)
                         Case CONCRETESECTIONTYPE.CIRCULAR, CONCRETESECTIONTYPE.CIRCULARVOID
-                            Hs.Add(CS.Bf * MyI.ConvDX)
-                            Bs.Add(CS.H * MyI.ConvDX)
+                            Hs.Add(CS.FlangeWidth * MyI.ConvDX)
+                            Bs.Add(CS.Height * MyI.ConvDX)
                         Case CONCRETESECTIONTYPE.BMS
                             'BMS
                             Select Case CS.SteelBMS(0).BM.Type
@@ -279,8 +279,8 @@ Partial Module MOD_PileSettlementAnalysis
                                     Bs.Add(CS.SteelBMS(0).BM.D * MyI.ConvDX)
                             End Select
                         Case Else
-                            Hs.Add(CS.H * MyI.ConvDX)
-                            Bs.Add(CS.H * MyI.ConvDX)
+                            Hs.Add(CS.Height * MyI.ConvDX)
+                            Bs.Add(CS.Height * MyI.ConvDX)
                     End Select
                 End If
             Next
@@ -663,7 +663,7 @@ Partial Module MOD_PileSettlementAnalysis
                     End If
 
                     If H.HasExternalRC Then
-                        dGH = H.RC.H * DS.ProjectInfo.ConvDX
+                        dGH = H.RC.Height * DS.ProjectInfo.ConvDX
                     End If
 
                     'save diameters at plates

@@ -201,7 +201,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                         If IsExternalPlate = True Then
                             ' External plate area comes from RC.A converted to area units.
-                            temparea1 = H.RC.A * (Project3D.GeneralInfo.ConvDX ^ 2)
+                            temparea1 = H.RC.Area * (Project3D.GeneralInfo.ConvDX ^ 2)
                         Else
                             temparea1 = H.MyPlates(j).AhelixEffective
                         End If
@@ -235,7 +235,7 @@ Partial Module MOD_PileSettlementAnalysis
                             ' The external plate gets a nominal thickness of 0.01, a diameter of
                             ' RC.H and no pitch.
                             SP.MyPlates(CheckPlateAcutual).T = 0.01
-                            SP.MyPlates(CheckPlateAcutual).D = H.RC.H
+                            SP.MyPlates(CheckPlateAcutual).D = H.RC.Height
                             SP.MyPlates(CheckPlateAcutual).Pitch = 0
                         Else
                             SP.MyPlates(CheckPlateAcutual).T = H.MyPlates(j).Th

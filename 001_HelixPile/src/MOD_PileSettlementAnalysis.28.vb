@@ -228,7 +228,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Dim Ac As Double
                 Dim Asteel As Double
                 Dim IA As Double
-                Ac = H.RC.A
+                Ac = H.RC.Area
                 Asteel = H.RC.ReturnTotalLongBarArea()
                 Ac -= Asteel
                 Dim myE As Double = Ac * (Concrete(H.RC.ConcMatIndex).E) + Asteel & RebarSteel(H.RC.RebarMatIndex).E

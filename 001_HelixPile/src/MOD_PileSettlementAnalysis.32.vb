@@ -19,9 +19,9 @@ Partial Module MOD_PileSettlementAnalysis
             ' The AS3600-2018 flag reaches ReturnDesignFyFc only for non-negative LoadType,
             ' but alpha1 below is applied for any LoadType.
             If C.IsAS3600_2018 = True AndAlso LoadType >= 0 Then IsAS3600_2018 = True
-            C.ReturnDesignFyFc(CSEC.Fc, f, CSEC.Fy, fgsteel, False, 6, IsAS3600_2018)
+            C.ReturnDesignFyFc(CSEC.ConcreteStrength, f, CSEC.SteelYieldStrength, fgsteel, False, 6, IsAS3600_2018)
             If C.IsAS3600_2018 = True Then
-                Dim myAlpha1 As Double = RCsolver.AS3600_2018_ReturnAlpha1(CSEC.Fc, MyI)
+                Dim myAlpha1 As Double = RCsolver.AS3600_2018_ReturnAlpha1(CSEC.ConcreteStrength, MyI)
                 f = f * myAlpha1
             End If
             ' Concrete counts only when LoadType is zero or above.
@@ -109,7 +109,7 @@ Partial Module MOD_PileSettlementAnalysis
                         Dim ExtConc As Double = mycsec.SteelSection_ExternalConcreteArea
                         Dim IntConc As Double = mycsec.SteelSection_InternalConcreteArea
                         ConfinedInRock = IsConfinedInRock(RES.StressPoints(MyN), ContinuumStartIndex, ContinuumEndIndex)
-                        Pcaps.Add(AxialCapacityWithPileSTRcodeSteel(SP, LoadType, C, MyI, NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getSteelSection, NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML, IntConc, ExtConc, mycsec.Fc, ConfinedInRock))
+                        Pcaps.Add(AxialCapacityWithPileSTRcodeSteel(SP, LoadType, C, MyI, NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getSteelSection, NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML, IntConc, ExtConc, mycsec.ConcreteStrength, ConfinedInRock))
                     Else
                         Pcaps.Add(AxialCapacityWithPileSTRcodeSteel(SP, LoadType, C, MyI, NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).getSteelSection, NonHelicalSections(SP.Li(i - 1).NonHelicalIndex).isInternal, MyXML))
                     End If

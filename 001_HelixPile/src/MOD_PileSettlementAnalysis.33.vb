@@ -48,7 +48,7 @@ Partial Module MOD_PileSettlementAnalysis
 
             '.................................................timber
             If CSEC.Type = 10 Then
-                As1 = Math.PI * Math.Pow(CSEC.H, 2) * 0.25
+                As1 = Math.PI * Math.Pow(CSEC.Height, 2) * 0.25
                 ' A positive Atapered replaces the circular area. The default of 0 keeps pi H^2 /
                 ' 4, for example H = 0.3 gives about 0.0707.
                 If Atapered > 0 Then As1 = Atapered '//use if cross sectio is tapered, not used yet
@@ -57,7 +57,7 @@ Partial Module MOD_PileSettlementAnalysis
                 ' Uplift uses timber tension strength in place of compression strength before the
                 ' code factor is applied.
                 If LoadType < 0 Then Fc = Timber(CSEC.TimberMatIndex).Ft(0)
-                Fy = C.ReturnDesignFy_Material(LoadType, MyI, Fc, SP, CSEC.H, 9, False, "f", "c.timb.des", MyXML)
+                Fy = C.ReturnDesignFy_Material(LoadType, MyI, Fc, SP, CSEC.Height, 9, False, "f", "c.timb.des", MyXML)
 
                 ' A returned stress of zero means the code gives no timber value, so a fixed
                 ' fraction of the compression strength is used.
@@ -72,7 +72,7 @@ Partial Module MOD_PileSettlementAnalysis
                 If HA.TimberPilesUseCMI Then
                     Dim Mys As New TimberPileSTRdesign
                     kf = Mys.AASHTO_Cf()
-                    Cm = Mys.AASHTO_Cm_WetServiceFactorFco(CSEC.H, Fy, kf, MyI)
+                    Cm = Mys.AASHTO_Cm_WetServiceFactorFco(CSEC.Height, Fy, kf, MyI)
                     MyXML.Add_SimpleEqual("C", "m", Math.Round(Cm, 3), " per table AASHTO 9th 8.4.4.3.1")
                     Fy = Cm * Fy
                     MyXML.Add_TwoParameterMultiply("f", "c.timb.des", "C", "m", "f", "c.timb.des", Math.Round(Fy, MyI.RoundF + 1), MyI.UnitFy)
@@ -105,14 +105,14 @@ Partial Module MOD_PileSettlementAnalysis
             ' casing-ignored check.
             If LoadType >= 0 And Ac > 0 Then 'when uplift skip concrete resistance
 
-                Hexternal = CSEC.H
+                Hexternal = CSEC.Height
                 ' The larger of the section and casing diameters is the size passed to the design
                 ' stress lookup.
                 If CSEC.HasExternalCasing() Then Hexternal = Math.Max(Hexternal, CSEC.ExternalCasingAndSectionDiameter())
 
                 CheckMoreMaterials = ReturnPileConcreteType(IsConfinedByRock, CSEC, SP)
 
-                Fy = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.Fc, SP, Hexternal, CheckMoreMaterials, CSEC.HasExternalCasing(), "f", "c", MyXML)
+                Fy = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.ConcreteStrength, SP, Hexternal, CheckMoreMaterials, CSEC.HasExternalCasing(), "f", "c", MyXML)
 
                 MyXML.Add_SimpleEqual("Net concrete area A", "conc", Math.Round(Ac, MyI.RoundA), MyI.UnitA)
                 MyXML.Add_SimpleEqual("Design concrete stress f", "c.des", Math.Round(Fy, MyI.RoundF), MyI.UnitFy)
@@ -179,7 +179,7 @@ Partial Module MOD_PileSettlementAnalysis
 
                 ''reinforcement
 
-                Fy = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.Fy, SP, CSEC.H, 3, False, "f", "ry", MyXML)
+                Fy = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.SteelYieldStrength, SP, CSEC.Height, 3, False, "f", "ry", MyXML)
 
 
                 MyXML.Add_SimpleEqual("Reinforcement area A", "rb", Math.Round(RcAreaWL, MyI.RoundA), MyI.UnitA)
@@ -207,7 +207,7 @@ Partial Module MOD_PileSettlementAnalysis
             'in driven steel pile capacity of concrete pile can be increased - for 100% casing interaction only - if casing is ignored
             If TotAc > 0 And Ac > 0 And LoadType > 0 Then
 
-                ConcFc = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.Fc, SP, Hexternal, 9, True, "f", "c", MyXML)
+                ConcFc = C.ReturnDesignFy_Material(LoadType, MyI, CSEC.ConcreteStrength, SP, Hexternal, 9, True, "f", "c", MyXML)
 
                 MyXML.Add_SimpleEqual("Design concrete stress f", "c.des", Math.Round(ConcFc, MyI.RoundF), MyI.UnitFy & " increased if casing is ignored")
 
@@ -234,7 +234,7 @@ Partial Module MOD_PileSettlementAnalysis
             If CSEC.PrestressType() > 0 Then
                 MyXML.Add_SimpleText("Section is prestressed:")
 
-                D = CSEC.H
+                D = CSEC.Height
                 Dim PrestressAllowableforce As Double = CSEC.returnTotalprestressForce()
 
                 MyXML.Add_SimpleEqual("P", "pr", Math.Round(PrestressAllowableforce, MyI.RoundF), " total initial prestress force")
@@ -248,7 +248,7 @@ Partial Module MOD_PileSettlementAnalysis
                 Else
 
                     ' This factor scales the prestress tension capacity in both uplift branches.
-                    NoPrestressing = C.ReturnDesignAlpha(LoadType, MyI, CSEC.Fy, SP, D, 3, False, "f", "y", MyXML)
+                    NoPrestressing = C.ReturnDesignAlpha(LoadType, MyI, CSEC.SteelYieldStrength, SP, D, 3, False, "f", "y", MyXML)
                     ' Only SP.Type = 2 keeps the full tension capacity without deducting the
                     ' prestress force.
                     If SP.Type = 2 Then 'prestress only in driven piles

@@ -43,7 +43,7 @@ Partial Module MOD_PileSettlementAnalysis
                 iProf = MyBeam.BM.Type
 
             ElseIf SX.Type = ConcreteSectionType.SIMPLE_CONCRETE Then
-                Htot = SX.H * DS1.ProjectInfo.ConvDX
+                Htot = SX.Height * DS1.ProjectInfo.ConvDX
             Else
                 'exit sub do not adjust shaft geotechnical resistance!!
                 Exit Sub

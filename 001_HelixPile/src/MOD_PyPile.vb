@@ -411,13 +411,13 @@ Partial Module MOD_PyPile
                 Dim RC = section.RC
                 ' Jacket concrete is transformed to steel by the ratio of its modulus to
                 ' section.E, just as grout is.
-                Dim AEQCON As Double = ModMain.Concrete(RC.ConcMatIndex).E / section.E * RC.A
+                Dim AEQCON As Double = ModMain.Concrete(RC.ConcMatIndex).E / section.E * RC.Area
                 Dim IEQCON As Double = ModMain.Concrete(RC.ConcMatIndex).E / section.E * RC.Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo)
                 Dim strRC As New ElasticSection
                 strRC.GENERAL_TYPE = 5
                 PileSections.Add(strRC)
 
-                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (AEQCON + section.A + RC.A) * Igeo, section.E * A, (IEQCON + section.I + section.ExternalPipe.I) * A4, IEQCON + section.I + RC.Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo) * A4, ((section.A + RC.A) * Igeo * ModMain.Steel(0).g + AEQCON * Igeo * ModMain.Concrete(RC.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), RC.H * Bgeo, RC.H * Bgeo)
+                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (AEQCON + section.A + RC.Area) * Igeo, section.E * A, (IEQCON + section.I + section.ExternalPipe.I) * A4, IEQCON + section.I + RC.Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo) * A4, ((section.A + RC.Area) * Igeo * ModMain.Steel(0).g + AEQCON * Igeo * ModMain.Concrete(RC.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), RC.Height * Bgeo, RC.Height * Bgeo)
                 ' A positive LrcONLY adds a concrete-only section. That section uses the
                 ' concrete modulus directly instead of a transformed area.
                 If pile.LrcONLY > 0 Then
@@ -428,7 +428,7 @@ Partial Module MOD_PyPile
                     strtP2.GENERAL_TYPE = 6
                     Dim Temp = RC.Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo) * A4
                     PileSections.Add(strtP2)
-                    PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (RC.A) * Igeo, ModMain.Concrete(RC.ConcMatIndex).E * A, Temp, Temp, (RC.A * Igeo * ModMain.Concrete(RC.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), RC.H * Bgeo, RC.H * Bgeo)
+                    PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (RC.Area) * Igeo, ModMain.Concrete(RC.ConcMatIndex).E * A, Temp, Temp, (RC.Area * Igeo * ModMain.Concrete(RC.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), RC.Height * Bgeo, RC.Height * Bgeo)
                 End If
 
             End If
@@ -445,11 +445,11 @@ Partial Module MOD_PyPile
             ElseIf (section.HasExternalRC And pile.ShaftIsGrouted) Then
 
                 Dim RC = section.RC
-                Dim grA As Double = ModMain.Concrete(RC.ConcMatIndex).E / section.E * PI * RC.A
+                Dim grA As Double = ModMain.Concrete(RC.ConcMatIndex).E / section.E * PI * RC.Area
                 Dim grI As Double = ModMain.Concrete(RC.ConcMatIndex).E / section.E * PI * RC.Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo)
                 Dim strtC As New ElasticSection
                 PileSections.Add(strtC)
-                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (grA + section.A + RC.A) * Igeo, section.E * A, (grI + section.I + section.ExternalPipe.I) * A4, grI + section.I + RC.Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo) * A4, ((section.A + RC.A) * Igeo * ModMain.Steel(0).g + grA * Igeo * ModMain.Concrete(RC.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), RC.H * Bgeo, RC.H * Bgeo)
+                PileSections(PileSections.Count - 1).inputElastic(PileSections.Count, (grA + section.A + RC.Area) * Igeo, section.E * A, (grI + section.I + section.ExternalPipe.I) * A4, grI + section.I + RC.Return_Ixx(False, MOD_3D_Project.DesignSections(0).ProjectInfo) * A4, ((section.A + RC.Area) * Igeo * ModMain.Steel(0).g + grA * Igeo * ModMain.Concrete(RC.ConcMatIndex).g) / (MOD_3D_Project.DesignSections(0).Water.g * MOD_3D_Project.DesignSections(0).ProjectInfo.ConvG), RC.Height * Bgeo, RC.Height * Bgeo)
             End If
 
         End Sub

@@ -1401,7 +1401,7 @@ L0:
         ''' none remain.
         ''' </summary>
         Public Function GetAverageSPTfrom_EL1_To_EL2(ByRef MyB As BoringHelpers.Boring, ByRef EL1 As Double, ByRef EL2 As Double) As Double
-            Dim Eltop As Double = MyB.MyLayers(1).EL 'elevation of boring
+            Dim Eltop As Double = MyB.Layers(1).EL 'elevation of boring
             Dim SptAtDepth As Double
             Dim Npts As Integer = 5
             Dim Eli As Double

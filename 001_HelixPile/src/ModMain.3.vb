@@ -530,7 +530,7 @@ Partial Module ModMain
         ' only X, Y and Z.
         For I = 1 To NL
 
-            L.MyLayers(I).EL *= U.L
+            L.Layers(I).EL *= U.L
 
         Next I
 
@@ -539,7 +539,7 @@ Partial Module ModMain
 
             For I = 1 To NL
 
-                L.MyLayers(I).EL = Math.Round(L.EL(I), 3)
+                L.Layers(I).EL = Math.Round(L.EL(I), 3)
 
             Next I
             L.X = Math.Round(L.X, 3)

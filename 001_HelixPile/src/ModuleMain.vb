@@ -50,8 +50,8 @@ Partial Public Class ProjectModel
                             End If
                         End If
                     Case BinaryResources.GetInt(0)
-                        If Math.Round(Depth * Info.Scale, Info.Alignment) = Math.Round(WaleSections(ii).SL.H, Info.Alignment) Then
-                            If Math.Round(Breadth * Info.Scale, Info.Alignment) = Math.Round(WaleSections(ii).SL.Bf, Info.Alignment) Then
+                        If Math.Round(Depth * Info.Scale, Info.Alignment) = Math.Round(WaleSections(ii).SL.Height, Info.Alignment) Then
+                            If Math.Round(Breadth * Info.Scale, Info.Alignment) = Math.Round(WaleSections(ii).SL.FlangeWidth, Info.Alignment) Then
                                 Return ii
                             End If
                         End If

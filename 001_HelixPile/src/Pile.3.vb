@@ -211,7 +211,7 @@ Partial Module MOD_PileClass
                         ' earlier, so they keep the shaft width.
                         DPIX = CInt(Math.Max(MyTB.ExternalPipe.Dp * MyI.ConvDX * ScaleX_C, 2))
                     Else
-                        DPIX = CInt(Math.Max((MyTB.RC.H) * MyI.ConvDX * ScaleX_C, 2))
+                        DPIX = CInt(Math.Max((MyTB.RC.Height) * MyI.ConvDX * ScaleX_C, 2))
                     End If
 
                     'build the drawing path
@@ -284,7 +284,7 @@ Partial Module MOD_PileClass
                         ' When both casing flags are set, the RC height overrides the pipe
                         ' diameter because it is assigned last.
                         If MyTB.HasExternalRC Then
-                            DPILE = MyTB.RC.H
+                            DPILE = MyTB.RC.Height
                         End If
                         Dim BrushPlate As New SolidBrush(Color.DarkSlateGray)
                         If ShowTransparentB Then BrushPlate.Color = Color.FromArgb(TranLevel, Color.DarkSlateGray)
@@ -437,7 +437,7 @@ Partial Module MOD_PileClass
             End If
             If tb.HasExternalRC Then
                 Lext = MyPile.Lexternal
-                Dext = tb.RC.H
+                Dext = tb.RC.Height
             End If
             ' Without casing length the shaft diameter applies everywhere.
             If Lext = 0 Then Return tb.Dp

@@ -69,7 +69,7 @@ Partial Module PileAnalysisModule4
                     Dgrout = Max(DBase, pileModel.ShaftGroutDiameter * ProjectGeneralInfo.ProjectInfo.x)
                 End If
                 If ModelPileInfo.HasExternalRC Then
-                    Dgrout = ModelPileInfo.ConcreteSection.H * ProjectGeneralInfo.ProjectInfo.x
+                    Dgrout = ModelPileInfo.ConcreteSection.Height * ProjectGeneralInfo.ProjectInfo.x
                 End If
 
                 For kkk = n To 0 Step -1

@@ -138,7 +138,7 @@ Partial Module PileAnalysisModule4
                         s.ar(vbIndex).PositionY = zrun
 
                         If IsRC = True Then
-                            AhelixEffective = c.ConcreteSection.A * CountryLookup.Project3D.GeneralInfo.x ^ BinaryResources.GetDouble(11)
+                            AhelixEffective = c.ConcreteSection.Area * CountryLookup.Project3D.GeneralInfo.x ^ BinaryResources.GetDouble(11)
                         Else
                             AhelixEffective = c.Helices(vbInital).AhelixEffective
                         End If
@@ -166,7 +166,7 @@ Partial Module PileAnalysisModule4
                             e.HelixPlates(vbIndex).Pitch = c.Helices(vbInital).Pitch
                         Else
                             e.HelixPlates(vbIndex).PlateThickness = BinaryResources.GetDouble(241)
-                            e.HelixPlates(vbIndex).Depth = c.ConcreteSection.H
+                            e.HelixPlates(vbIndex).Depth = c.ConcreteSection.Height
                             e.HelixPlates(vbIndex).Pitch = BinaryResources.GetDouble(8)
                         End If
                         e.HelixPlates(vbIndex).Allowance = AhelixEffective

@@ -136,7 +136,7 @@ Partial Friend Module PileAnalysisModule4
                         Aeffect *= Math.Max(ProjectDesignCases.Settlement_Aeffect / BinaryResources.GetDouble(88), BinaryResources.GetDouble(240))
                     End If
                 ElseIf SectionProp.HasExternalRC AndAlso HelixLeadDepth <= HSGeometry.Lexternal Then
-                    Dim ConcArea As Double = SectionProp.ConcreteSection.A
+                    Dim ConcArea As Double = SectionProp.ConcreteSection.Area
                     Dim RebarAreaTotal As Double = SectionProp.ConcreteSection.ReturnTotalLongBarArea
                     ConcArea -= RebarAreaTotal
                     Dim AEq As Double = ConcArea * CountryLookup.Concrete(SectionProp.ConcreteSection.ConcMatIndex).E + RebarAreaTotal & CountryLookup.RebarSteel(SectionProp.ConcreteSection.RebarMatIndex).E

@@ -30,7 +30,7 @@ Partial Module PileAnalysisModule4
             Dim MinConcLength As Double
 
             If Pile_Pipifint.Type = BinaryResources.GetInt(21) Then
-                Dim Timber_Less_Than_Ground As Double = BinaryResources.GetDouble(10) * Pile_Pipifint.H ^ BinaryResources.GetDouble(11) * BinaryResources.GetDouble(1)
+                Dim Timber_Less_Than_Ground As Double = BinaryResources.GetDouble(10) * Pile_Pipifint.Height ^ BinaryResources.GetDouble(11) * BinaryResources.GetDouble(1)
                 If Fallback_Deriv > BinaryResources.GetFloat(20) Then
                     Timber_Less_Than_Ground = Fallback_Deriv
                 End If
@@ -40,7 +40,7 @@ Partial Module PileAnalysisModule4
                     ConcreteFc = Sapi.StructuralMaterials(Pile_Pipifint.TimberMatIndex).Ft(BinaryResources.GetInt(1))
                 End If
 
-                Cap_bore_Deriv = Pile.ReturnDesignFy_Material(Gu_Init, LF, ConcreteFc, localB, Pile_Pipifint.H, BinaryResources.GetInt(20), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 58291), AddToHistory_Init)
+                Cap_bore_Deriv = Pile.ReturnDesignFy_Material(Gu_Init, LF, ConcreteFc, localB, Pile_Pipifint.Height, BinaryResources.GetInt(20), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 58291), AddToHistory_Init)
 
                 If Cap_bore_Deriv = BinaryResources.GetDouble(8) Then
                     Cap_bore_Deriv = BinaryResources.GetDouble(429) * Sapi.StructuralMaterials(Pile_Pipifint.TimberMatIndex).Fc
@@ -52,7 +52,7 @@ Partial Module PileAnalysisModule4
                 If setting.TimberPilesUseCMI Then
                     Dim CMfactor As TimberDesignModule.DesignCalculator = New TimberDesignModule.DesignCalculator
                     Dim cf_val As Double = CMfactor.AASHTO_Cf
-                    Dim Cmfact As Double = CMfactor.AASHTO_Cm_WetServiceFactorFco(Pile_Pipifint.H, Cap_bore_Deriv, cf_val, LF)
+                    Dim Cmfact As Double = CMfactor.AASHTO_Cm_WetServiceFactorFco(Pile_Pipifint.Height, Cap_bore_Deriv, cf_val, LF)
                     AddToHistory_Init.Add_SimpleEqual(TextDecoder.Decode("", 62015), TextDecoder.Decode("", 61664), CStr(Math.Round(Cmfact, BinaryResources.GetInt(2))), TextDecoder.Decode("", 63699))
                     Cap_bore_Deriv = Cap_bore_Deriv * Cmfact
                     AddToHistory_Init.Add_TwoParameterMultiply(TextDecoder.Decode("", 63410), TextDecoder.Decode("", 58291), TextDecoder.Decode("", 62015), TextDecoder.Decode("", 61664), TextDecoder.Decode("", 63410), TextDecoder.Decode("", 58291), CStr(Math.Round(Cap_bore_Deriv, LF.Style + BinaryResources.GetInt(0))), LF.Solvent)
@@ -69,12 +69,12 @@ Partial Module PileAnalysisModule4
                 NetArea = Pile_Pipifint.ReturnNetConcreteArea(LongBarArea, Sapi)
                 If If(Gu_Init < BinaryResources.GetInt(1), 1, 0) = BinaryResources.GetInt(1) And NetArea > BinaryResources.GetDouble(8) Then
 
-                    Dim Concmaterialdiameter As Double = Pile_Pipifint.H
+                    Dim Concmaterialdiameter As Double = Pile_Pipifint.Height
                     If Pile_Pipifint.HasExternalCasing Then
                         Concmaterialdiameter = Math.Max(Concmaterialdiameter, Pile_Pipifint.ExternalCasingAndSectionDiameter)
                     End If
                     ConcreteMat = ReturnPileConcreteType(Designed_Ref, Pile_Pipifint, localB)
-                    Cap_TotaR_Deriv = Pile.ReturnDesignFy_Material(Gu_Init, LF, Pile_Pipifint.Fc, localB, Concmaterialdiameter, ConcreteMat, Pile_Pipifint.HasExternalCasing, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 58623), AddToHistory_Init)
+                    Cap_TotaR_Deriv = Pile.ReturnDesignFy_Material(Gu_Init, LF, Pile_Pipifint.ConcreteStrength, localB, Concmaterialdiameter, ConcreteMat, Pile_Pipifint.HasExternalCasing, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 58623), AddToHistory_Init)
 
                     AddToHistory_Init.Add_SimpleEqual(TextDecoder.Decode("", 62111), TextDecoder.Decode("", 58980), CStr(Math.Round(NetArea, LF.Precision)), LF.Texture)
 
@@ -121,8 +121,8 @@ Partial Module PileAnalysisModule4
 
                 'STEEL REINFORCEMENT IN CONCRETE PILE IF CONCRETE HAS MATERIAL
                 If LongBarArea > BinaryResources.GetDouble(8) Then
-                    MinConcLength = Pile_Pipifint.H
-                    Cap_TotaR_Deriv = Pile.ReturnDesignFy_Material(Gu_Init, LF, Pile_Pipifint.Fy, localB, MinConcLength, BinaryResources.GetInt(2), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 61174), AddToHistory_Init)
+                    MinConcLength = Pile_Pipifint.Height
+                    Cap_TotaR_Deriv = Pile.ReturnDesignFy_Material(Gu_Init, LF, Pile_Pipifint.SteelYieldStrength, localB, MinConcLength, BinaryResources.GetInt(2), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 61174), AddToHistory_Init)
 
 
                     AddToHistory_Init.Add_SimpleEqual(TextDecoder.Decode("", 63055), TextDecoder.Decode("", 61835), CStr(Math.Round(LongBarArea, LF.Precision)), LF.Texture)
@@ -140,12 +140,12 @@ Partial Module PileAnalysisModule4
 
                 If TotalCap > BinaryResources.GetDouble(8) And NetArea > BinaryResources.GetDouble(8) And Gu_Init > BinaryResources.GetInt(1) Then
                     'BOR_down
-                    Dim Concmaterialdiameter As Double = Pile_Pipifint.H
+                    Dim Concmaterialdiameter As Double = Pile_Pipifint.Height
                     If Pile_Pipifint.HasExternalCasing Then
                         Concmaterialdiameter = Math.Max(Concmaterialdiameter, Pile_Pipifint.ExternalCasingAndSectionDiameter)
                     End If
 
-                    Cap_bore_Deriv = Pile.ReturnDesignFy_Material(Gu_Init, LF, Pile_Pipifint.Fc, localB, Concmaterialdiameter, BinaryResources.GetInt(20), BinaryResources.GetInt(0) <> 0, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 58623), AddToHistory_Init)
+                    Cap_bore_Deriv = Pile.ReturnDesignFy_Material(Gu_Init, LF, Pile_Pipifint.ConcreteStrength, localB, Concmaterialdiameter, BinaryResources.GetInt(20), BinaryResources.GetInt(0) <> 0, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 58623), AddToHistory_Init)
 
                     AddToHistory_Init.Add_SimpleEqual(TextDecoder.Decode("", 57745), TextDecoder.Decode("", 60175), CStr(Math.Round(Cap_bore_Deriv, LF.Style)), LF.Solvent & TextDecoder.Decode("", 61709))
 
@@ -164,7 +164,7 @@ Partial Module PileAnalysisModule4
                 ' here we need to provide the design capacity for prestress effects
                 If Pile_Pipifint.PrestressType > BinaryResources.GetInt(1) Then
                     AddToHistory_Init.Add_SimpleText(TextDecoder.Decode("", 63336))
-                    Dim ForceAreatemp As Double = Pile_Pipifint.H
+                    Dim ForceAreatemp As Double = Pile_Pipifint.Height
                     Dim PPForce As Double = Pile_Pipifint.returnTotalprestressForce
                     AddToHistory_Init.Add_SimpleEqual(TextDecoder.Decode("", 59727), TextDecoder.Decode("", 63632), CStr(Math.Round(PPForce, LF.Style)), TextDecoder.Decode("", 62535))
 
@@ -172,7 +172,7 @@ Partial Module PileAnalysisModule4
                         Deriv_Cap = Deriv_Cap - PPForce
                         AddToHistory_Init.Add_TwoParameterSubtract(TextDecoder.Decode("", 60326), TextDecoder.Decode("", 62973), TextDecoder.Decode("", 59838), TextDecoder.Decode("", 62957), TextDecoder.Decode("", 59727), TextDecoder.Decode("", 63632), CStr(Math.Round(Deriv_Cap, LF.Style)), LF.Solvent)
                     Else
-                        Dim AlphaFactorPilePTR As Double = Pile.ReturnDesignAlpha(Gu_Init, LF, Pile_Pipifint.Fy, localB, ForceAreatemp, BinaryResources.GetInt(2), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 60079), AddToHistory_Init)
+                        Dim AlphaFactorPilePTR As Double = Pile.ReturnDesignAlpha(Gu_Init, LF, Pile_Pipifint.SteelYieldStrength, localB, ForceAreatemp, BinaryResources.GetInt(2), BinaryResources.GetInt(1) <> 0, TextDecoder.Decode("", 63410), TextDecoder.Decode("", 60079), AddToHistory_Init)
 
                         If localB.Type = BinaryResources.GetInt(3) Then
                             AddToHistory_Init.Add_SimpleText(TextDecoder.Decode("", 62454))

@@ -121,8 +121,8 @@ Module PlanRenderer2
         If RCC.ShearRebar.SteelArea > BinaryResources.GetDouble(8) Then
             Dim PenW As Integer = RCC.ShearRebar.Diameter * GS * Scale
             If PenW > 0 Then
-                sep = ((RCC.Height - BinaryResources.GetDouble(11) * RCC.RStop(0).C + RCC.RStop(0).R.Diameter + RCC.ShearRebar.Diameter) / BinaryResources.GetDouble(11))
-                Dim mysep As Integer = (RCC.Height - BinaryResources.GetDouble(11) * RCC.RStop(0).C + RCC.RStop(0).R.Diameter + RCC.ShearRebar.Diameter)
+                sep = ((RCC.Height - BinaryResources.GetDouble(11) * RCC.RStop(0).CentreCoord + RCC.RStop(0).Bar.Diameter + RCC.ShearRebar.Diameter) / BinaryResources.GetDouble(11))
+                Dim mysep As Integer = (RCC.Height - BinaryResources.GetDouble(11) * RCC.RStop(0).CentreCoord + RCC.RStop(0).Bar.Diameter + RCC.ShearRebar.Diameter)
                 Dim RvrPen As New Pen(Color.DarkGray, PenW)
                 X0 = sxt - sep * Scale * GS
                 y0 = syt - sep * Scale * GS
@@ -132,8 +132,8 @@ Module PlanRenderer2
         End If
 
         For w = 0 To RCC.RStop.GetUpperBound(0)
-            rx = RCC.RStop(w).N
-            sep = (RCC.Height - BinaryResources.GetDouble(11) * RCC.RStop(w).C) / BinaryResources.GetDouble(11)
+            rx = RCC.RStop(w).Position2
+            sep = (RCC.Height - BinaryResources.GetDouble(11) * RCC.RStop(w).CentreCoord) / BinaryResources.GetDouble(11)
 
             SlabDesign.CONC_COL_DetRebarXY(R, S, rx, sep)
             'loop through the rebar coordinates
@@ -141,7 +141,7 @@ Module PlanRenderer2
                 X0 = sxt - R(i) * Scale * GS
                 y0 = syt + S(i) * Scale * GS
                 Try
-                    SlabDesign.Draw_Rebar(G, RCC.RStop(w).R, X0, y0, T, Color.Black)
+                    SlabDesign.Draw_Rebar(G, RCC.RStop(w).Bar, X0, y0, T, Color.Black)
                 Catch ex As Exception
                 End Try
             Next i

@@ -1180,7 +1180,7 @@ Module ProjectExportHelpers
                         concres = deepMain.Gids(wallholo.LagIndex_Conc)
                     End If
 
-                    Lagthickness = LegacyProjectImporter.ProjectHelpers.convDXtoBig(concres.Section.H)
+                    Lagthickness = LegacyProjectImporter.ProjectHelpers.convDXtoBig(concres.Section.Height)
 
                 Case 2
                     Lagthickness = LegacyProjectImporter.ProjectHelpers.convDXtoBig(wallholo.Lag_SteelT)

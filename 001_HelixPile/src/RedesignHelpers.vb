@@ -1222,9 +1222,9 @@ L0:
                     Vl *= 2
                 Case WallEnum.SoilNails
                     DoRedesignShear = True
-                    Vl *= bi.Diaphragm(0).Bf / bi.Diaphragm(0).Sh 'Per M2 of Shortcrete or Per ft2 of shortcrete
+                    Vl *= bi.Diaphragm(0).FlangeWidth / bi.Diaphragm(0).ShearSpacingHorizontal 'Per M2 of Shortcrete or Per ft2 of shortcrete
             End Select
-            Vl *= BinaryResources.GetDouble(9) / (bi.Diaphragm(0).Sv * ProjInfo.Span) 'Second term change unit from cm2 to m2.
+            Vl *= BinaryResources.GetDouble(9) / (bi.Diaphragm(0).ShearSpacingVertical * ProjInfo.Span) 'Second term change unit from cm2 to m2.
             Dim ShearStrength As Double = wL.RES.bw
             Dim DesignStrength As Double
             DesignStrength = Vl * ShearStrength * BinaryResources.GetDouble(493)
@@ -1269,7 +1269,7 @@ L0:
                                         ModulusOFE *= 2
                                     Case WallEnum.SoilNails
                                         DoRedesignShear = True
-                                        ModulusOFE *= bi.Diaphragm(0).Bf / bi.Diaphragm(0).Sh 'Per M2 of Shortcrete or Per ft2 of shortcrete
+                                        ModulusOFE *= bi.Diaphragm(0).FlangeWidth / bi.Diaphragm(0).ShearSpacingHorizontal 'Per M2 of Shortcrete or Per ft2 of shortcrete
                                 End Select
 
                                 ModulusOFE *= BinaryResources.GetDouble(9) / (BarDT(i) * ProjInfo.Span) 'Second term change unit from cm2 to m2.
@@ -1318,7 +1318,7 @@ L0:
                 Dim Select_Frm As New HelixPile.FRM_OptimizeSlabsSelect(OptionIndex, OptModulus, Select_Options_As_String)
                 Dim mindesign As Integer = OptionIndex(Select_Frm.MyVAL)
                 If mindesign >= 0 Then
-                    AllProjectInfo.Walls(CurrentSection.MyWallIndex(StageIndex)).Diaphragm(0).Sv = OptBarDT(mindesign)
+                    AllProjectInfo.Walls(CurrentSection.MyWallIndex(StageIndex)).Diaphragm(0).ShearSpacingVertical = OptBarDT(mindesign)
                     AllProjectInfo.Walls(CurrentSection.MyWallIndex(StageIndex)).Diaphragm(0).Rv = OptRebars(mindesign)
                     RedesignMessage &= Vn & "Wall with index """ & CurrentSection.MyWallIndex(StageIndex) & """ and Name =  """ & AllProjectInfo.Walls(CurrentSection.MyWallIndex(StageIndex)).Name & """  Had been optimized: "
                     RedesignMessage &= Vn & Math.Round(OptBarDT(mindesign), 2) & AllProjectInfo.GeneralInfo.Finish & Npa(105) & OptRebars(mindesign).Name & Npa(106)

@@ -71,9 +71,9 @@ Friend Class ReinforcedConcreteSection
         Me.Diameter = 3.8
         Me.ConcreteCover = 5
         Me.Nlong = 12
-        Me.Along = CountryLookup.Rebars(3).Ast
+        Me.Along = CountryLookup.Rebars(3).SteelArea
         Me.Nbundle = 1
-        Me.Atrans = CountryLookup.Rebars(1).Ast
+        Me.Atrans = CountryLookup.Rebars(1).SteelArea
         Me.Strans = 50
         ParametrizationConcreteSection()
     End Sub
@@ -416,23 +416,23 @@ Friend Class ReinforcedConcreteSection
         Me.SectionConcreteSection.RStop(0).CentreCoord = Me.ConcreteCover
         ReDim Me.SectionConcreteSection.RStop(0)
         Me.SectionConcreteSection.RStop(0) = New SectionModule.RebarGroup
-        Me.SectionConcreteSection.RStop(0).Bar.D = Math.Sqrt(4 * Me.Along / Math.PI)
+        Me.SectionConcreteSection.RStop(0).Bar.Diameter = Math.Sqrt(4 * Me.Along / Math.PI)
         Me.SectionConcreteSection.RStop(0).Bar.Name = Me.nameLong
-        Me.SectionConcreteSection.RStop(0).Bar.Ast = Me.Along
+        Me.SectionConcreteSection.RStop(0).Bar.SteelArea = Me.Along
         Me.SectionConcreteSection.RStop(0).Position2 = Me.Nlong
         Me.SectionConcreteSection.RStop(0).CentreCoord = Me.ConcreteCover
         Me.SectionConcreteSection.RStop(0).Cclear = Me.hcClear
         Me.SectionConcreteSection.ClearanceType = Me.ClearanceType
 
-        Me.SectionConcreteSection.RSbot(0).Bar.D = Math.Sqrt(4 * Me.Along / Math.PI)
+        Me.SectionConcreteSection.RSbot(0).Bar.Diameter = Math.Sqrt(4 * Me.Along / Math.PI)
         Me.SectionConcreteSection.RSbot(0).Bar.Name = Me.nameLong
-        Me.SectionConcreteSection.RSbot(0).Bar.Ast = Me.Along
+        Me.SectionConcreteSection.RSbot(0).Bar.SteelArea = Me.Along
         Me.SectionConcreteSection.RSbot(0).Position2 = Me.Nlong
         Me.SectionConcreteSection.RSbot(0).CentreCoord = Me.ConcreteCover
 
-        Me.SectionConcreteSection.ShearRebar.Ast = Me.Atrans
+        Me.SectionConcreteSection.ShearRebar.SteelArea = Me.Atrans
         Me.SectionConcreteSection.ShearRebar.Name = Me.nameTrans
-        Me.SectionConcreteSection.ShearRebar.D = Math.Sqrt(4 * Me.Atrans / Math.PI)
+        Me.SectionConcreteSection.ShearRebar.Diameter = Math.Sqrt(4 * Me.Atrans / Math.PI)
 
         Me.SectionConcreteSection.UseUserRebars = Me.hasUserDefinedReinforcement
         If Me.hasUserDefinedReinforcement Then
@@ -456,10 +456,10 @@ Friend Class ReinforcedConcreteSection
         Me.Diameter = SectionConcreteSection.Height
         Me.InnerDiameter = SectionConcreteSection.Dinside
         Me.ConcreteCover = SectionConcreteSection.RStop(0).CentreCoord
-        Me.Along = SectionConcreteSection.RStop(0).Bar.Ast
+        Me.Along = SectionConcreteSection.RStop(0).Bar.SteelArea
         Me.Nlong = SectionConcreteSection.RStop(0).Position2
         Me.nameLong = SectionConcreteSection.RStop(0).Bar.Name
-        Me.Atrans = SectionConcreteSection.ShearRebar.Ast
+        Me.Atrans = SectionConcreteSection.ShearRebar.SteelArea
         Me.nameTrans = SectionConcreteSection.ShearRebar.Name
 
         Me.ConcreteId = SectionConcreteSection.ConcMatIndex

@@ -308,22 +308,22 @@ Friend Class ReinforcedConcreteSection2
         SectionConcreteSection.RStop(0).CentreCoord = CoverDepth
         ReDim SectionConcreteSection.RStop(0)
         SectionConcreteSection.RStop(0) = New SectionModule.RebarGroup
-        SectionConcreteSection.RStop(0).Bar.D = Math.Sqrt(4 * Along / Math.PI)
+        SectionConcreteSection.RStop(0).Bar.Diameter = Math.Sqrt(4 * Along / Math.PI)
         SectionConcreteSection.RStop(0).Bar.Name = nameLong
-        SectionConcreteSection.RStop(0).Bar.Ast = Along
+        SectionConcreteSection.RStop(0).Bar.SteelArea = Along
         SectionConcreteSection.RStop(0).Position2 = Nlong
         SectionConcreteSection.RStop(0).CentreCoord = CoverDepth
-        SectionConcreteSection.RSbot(0).Bar.D = Math.Sqrt(4 * Along / Math.PI)
+        SectionConcreteSection.RSbot(0).Bar.Diameter = Math.Sqrt(4 * Along / Math.PI)
         SectionConcreteSection.RSbot(0).Bar.Name = nameLong
-        SectionConcreteSection.RSbot(0).Bar.Ast = Along
+        SectionConcreteSection.RSbot(0).Bar.SteelArea = Along
         SectionConcreteSection.RSbot(0).Position2 = Nlong
         SectionConcreteSection.RSbot(0).CentreCoord = CoverDepth
         SectionConcreteSection.RSbot(0).Cclear = hcClear
         SectionConcreteSection.RStop(0).Cclear = hcClear
         SectionConcreteSection.ClearanceType = ClearanceType
-        SectionConcreteSection.ShearRebar.Ast = Atrans
+        SectionConcreteSection.ShearRebar.SteelArea = Atrans
         SectionConcreteSection.ShearRebar.Name = nameTrans
-        SectionConcreteSection.ShearRebar.D = Math.Sqrt(4 * Atrans / Math.PI)
+        SectionConcreteSection.ShearRebar.Diameter = Math.Sqrt(4 * Atrans / Math.PI)
         SectionConcreteSection.UseUserRebars = hasUserDefinedReinforcement
         If hasUserDefinedReinforcement Then
             Call SectionConcreteSection.UserRebars.Clear()
@@ -345,10 +345,10 @@ Friend Class ReinforcedConcreteSection2
         Name = source.Name
         Depth = source.Height
         CoverDepth = source.RStop(0).CentreCoord
-        Along = source.RStop(0).Bar.Ast
+        Along = source.RStop(0).Bar.SteelArea
         Nlong = source.RStop(0).Position2
         nameLong = source.RStop(0).Bar.Name
-        Atrans = source.ShearRebar.Ast
+        Atrans = source.ShearRebar.SteelArea
         nameTrans = source.ShearRebar.Name
         ConcreteId = source.ConcMatIndex
         SteelRebarId = source.RebarMatIndex

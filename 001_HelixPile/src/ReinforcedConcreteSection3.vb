@@ -65,8 +65,8 @@ Class ReinforcedConcreteSection3
         NlongLeft = 0
         NlongRight = 0
 
-        DlongTop = CountryLookup.Rebars(3).D
-        DlongBottom = CountryLookup.Rebars(3).D
+        DlongTop = CountryLookup.Rebars(3).Diameter
+        DlongBottom = CountryLookup.Rebars(3).Diameter
 
         DlongRight = 0
         DlongLeft = 0
@@ -74,7 +74,7 @@ Class ReinforcedConcreteSection3
         RebarNameTop = CountryLookup.Rebars(3).Name
         RebarNameBottom = CountryLookup.Rebars(3).Name
         bartypeTrans = CountryLookup.Rebars(1).Name
-        Atrans = CountryLookup.Rebars(1).Ast
+        Atrans = CountryLookup.Rebars(1).SteelArea
         Strans = 14
         Nstirrups = 1
         ShearSpace = 4
@@ -467,7 +467,7 @@ Class ReinforcedConcreteSection3
 
         Next
 
-        Dim tableArea As Double = (SlabDesign.RebarFrom(CountryLookup.Rebars, bartypeTrans).Ast)
+        Dim tableArea As Double = (SlabDesign.RebarFrom(CountryLookup.Rebars, bartypeTrans).SteelArea)
         If tableArea > 0 And (tableArea = Atrans) = False Then
 
             Atrans = tableArea ' Adjust for old bug!
@@ -489,9 +489,9 @@ Class ReinforcedConcreteSection3
         ' Upper
         ReDim SectionConcreteSection.RStop(0)
         SectionConcreteSection.RStop(0) = New SectionModule.RebarGroup
-        SectionConcreteSection.RStop(0).Bar.D = DlongTop
+        SectionConcreteSection.RStop(0).Bar.Diameter = DlongTop
         SectionConcreteSection.RStop(0).Bar.Name = RebarNameTop
-        SectionConcreteSection.RStop(0).Bar.Ast = DlongTop ^ 2 * 3.14 / 4
+        SectionConcreteSection.RStop(0).Bar.SteelArea = DlongTop ^ 2 * 3.14 / 4
         SectionConcreteSection.RStop(0).Position2 = NlongTop
         SectionConcreteSection.RStop(0).CentreCoord = hcH
 
@@ -499,9 +499,9 @@ Class ReinforcedConcreteSection3
 
         ReDim SectionConcreteSection.RSbot(0)
         SectionConcreteSection.RSbot(0) = New SectionModule.RebarGroup
-        SectionConcreteSection.RSbot(0).Bar.D = DlongBottom
+        SectionConcreteSection.RSbot(0).Bar.Diameter = DlongBottom
         SectionConcreteSection.RSbot(0).Bar.Name = RebarNameBottom
-        SectionConcreteSection.RSbot(0).Bar.Ast = DlongBottom ^ 2 * 3.14 / 4
+        SectionConcreteSection.RSbot(0).Bar.SteelArea = DlongBottom ^ 2 * 3.14 / 4
         SectionConcreteSection.RSbot(0).Position2 = NlongBottom
         SectionConcreteSection.RSbot(0).CentreCoord = hcH
 
@@ -513,9 +513,9 @@ Class ReinforcedConcreteSection3
 
         ' stirrup
 
-        SectionConcreteSection.ShearRebar.Ast = Atrans
+        SectionConcreteSection.ShearRebar.SteelArea = Atrans
         SectionConcreteSection.ShearRebar.Name = bartypeTrans
-        SectionConcreteSection.ShearRebar.D = Math.Sqrt(4 * Atrans / 3.14)
+        SectionConcreteSection.ShearRebar.Diameter = Math.Sqrt(4 * Atrans / 3.14)
 
         SectionConcreteSection.N_stirrup_legs = Nstirrups
 
@@ -545,21 +545,21 @@ Class ReinforcedConcreteSection3
         W = SectionB.FlangeWidth
         Name = SectionB.Name
 
-        DlongTop = SectionB.RStop(0).Bar.D
+        DlongTop = SectionB.RStop(0).Bar.Diameter
         RebarNameTop = SectionB.RStop(0).Bar.Name
-        DlongTop = Math.Sqrt(4 * SectionB.RStop(0).Bar.Ast / 3.14)
+        DlongTop = Math.Sqrt(4 * SectionB.RStop(0).Bar.SteelArea / 3.14)
         NlongTop = SectionB.RStop(0).Position2
 
         hcH = SectionB.RStop(0).CentreCoord
 
-        DlongBottom = SectionB.RSbot(0).Bar.D
+        DlongBottom = SectionB.RSbot(0).Bar.Diameter
         RebarNameBottom = SectionB.RSbot(0).Bar.Name
-        DlongBottom = Math.Sqrt(4 * SectionB.RSbot(0).Bar.Ast / 3.14)
+        DlongBottom = Math.Sqrt(4 * SectionB.RSbot(0).Bar.SteelArea / 3.14)
         NlongBottom = SectionB.RSbot(0).Position2
 
         hcW = SectionB.RSbot(0).CentreCoord
 
-        Atrans = SectionB.ShearRebar.Ast
+        Atrans = SectionB.ShearRebar.SteelArea
         bartypeTrans = SectionB.ShearRebar.Name
 
         Nstirrups = SectionB.N_stirrup_legs
@@ -617,7 +617,7 @@ Class ReinforcedConcreteSection3
         Me.RebarNameTop = bartype
         Me.RebarNameBottom = bartype
 
-        Atrans = CountryLookup.Rebars(1).Ast
+        Atrans = CountryLookup.Rebars(1).SteelArea
         bartypeTrans = CountryLookup.Rebars(1).Name
         ConcreteId = Conc
         SteelRebarId = Steel
@@ -633,9 +633,9 @@ Class ReinforcedConcreteSection3
             temp.Y1 = 0
             temp.nBars = 1
 
-            temp.Bar.D = sD
+            temp.Bar.Diameter = sD
             temp.Bar.Name = bartype
-            temp.Bar.Ast = 3.14 * sD ^ 2 / 4
+            temp.Bar.SteelArea = 3.14 * sD ^ 2 / 4
             UserRebars.Add(temp)
 
         Else

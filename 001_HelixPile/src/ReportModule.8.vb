@@ -99,23 +99,23 @@ Partial Module ReportModule
                     For i As Integer = BinaryResources.GetInt(1) To n Step BinaryResources.GetInt(0)
                         Sig(BinaryResources.GetInt(1), i + BinaryResources.GetInt(3)) = TextDecoder.Decode("", 59232)
                         Sig(BinaryResources.GetInt(0), i + BinaryResources.GetInt(3)) = SoilCodeDefaults.ColumnList(i).Name
-                        Sig(BinaryResources.GetInt(3), i + BinaryResources.GetInt(3)) = SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).Name
-                        Sig(BinaryResources.GetInt(2), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_Fr, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(15), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_C, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(16), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_Su, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(17), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_EQ, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(18), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_LP, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(19), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_LV, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(20), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_ANCH_P, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(21), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_ANCH_T, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(22), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_DriveEarth, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(23), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_RES, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(24), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_WaterDR, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(25), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_WaterRES, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(26), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_HYDgDST, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(27), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_HYDgSTAB, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(28), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_gDSTAB, BinaryResources.GetInt(3)).ToString
-                        Sig(BinaryResources.GetInt(14), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).S(BinaryResources.GetInt(1)).F_gSTAB, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(3), i + BinaryResources.GetInt(3)) = SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).Name
+                        Sig(BinaryResources.GetInt(2), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_Fr, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(15), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_C, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(16), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_Su, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(17), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_EQ, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(18), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_LP, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(19), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_LV, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(20), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_ANCH_P, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(21), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_ANCH_T, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(22), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_DriveEarth, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(23), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_RES, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(24), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_WaterDR, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(25), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_WaterRES, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(26), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_HYDgDST, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(27), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_HYDgSTAB, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(28), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_gDSTAB, BinaryResources.GetInt(3)).ToString
+                        Sig(BinaryResources.GetInt(14), i + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.ColumnList(i).Cases(BinaryResources.GetInt(1)).F_gSTAB, BinaryResources.GetInt(3)).ToString
                     Next
                 Else
                     For st As Integer = BinaryResources.GetInt(1) To n Step BinaryResources.GetInt(0)
@@ -124,51 +124,51 @@ Partial Module ReportModule
                         If sect.Stages(st).SoilCode_Use Then
                             Sig(BinaryResources.GetInt(1), st + BinaryResources.GetInt(3)) = st.ToString
                             Sig(BinaryResources.GetInt(0), st + BinaryResources.GetInt(3)) = SoilCodeDefaults.Columns(DC).Name
-                            Sig(BinaryResources.GetInt(3), st + BinaryResources.GetInt(3)) = SoilCodeDefaults.Columns(DC).S(SC).Name.Replace(TextDecoder.Decode("", 60027), "")
-                            Sig(BinaryResources.GetInt(2), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_Fr, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(15), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_C, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(16), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_Su, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(17), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_EQ, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(3), st + BinaryResources.GetInt(3)) = SoilCodeDefaults.Columns(DC).Cases(SC).Name.Replace(TextDecoder.Decode("", 60027), "")
+                            Sig(BinaryResources.GetInt(2), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_Fr, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(15), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_C, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(16), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_Su, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(17), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_EQ, BinaryResources.GetInt(3)).ToString
                             Sig(BinaryResources.GetInt(18), st + BinaryResources.GetInt(3)) =
-                                Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_LP, BinaryResources.GetInt(3)).ToString
+                                Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_LP, BinaryResources.GetInt(3)).ToString
                             Sig(BinaryResources.GetInt(19), st + BinaryResources.GetInt(3)) =
-                                Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_LV, BinaryResources.GetInt(3)).ToString
+                                Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_LV, BinaryResources.GetInt(3)).ToString
                             Sig(BinaryResources.GetInt(20), st + BinaryResources.GetInt(3)) =
-                                Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_ANCH_P, BinaryResources.GetInt(3)).ToString
+                                Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_ANCH_P, BinaryResources.GetInt(3)).ToString
                             Sig(BinaryResources.GetInt(21), st + BinaryResources.GetInt(3)) =
-                                Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_ANCH_T, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(22), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_DriveEarth, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(23), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_RES, BinaryResources.GetInt(3)).ToString
+                                Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_ANCH_T, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(22), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_DriveEarth, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(23), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_RES, BinaryResources.GetInt(3)).ToString
                             Sig(BinaryResources.GetInt(24), st + BinaryResources.GetInt(3)) =
-                                Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_WaterDR, BinaryResources.GetInt(3)).ToString
+                                Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_WaterDR, BinaryResources.GetInt(3)).ToString
                             Sig(BinaryResources.GetInt(25), st + BinaryResources.GetInt(3)) =
-                                Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_WaterRES, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(26), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_HYDgDST, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(27), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_HYDgSTAB, BinaryResources.GetInt(3)).ToString
+                                Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_WaterRES, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(26), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_HYDgDST, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(27), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_HYDgSTAB, BinaryResources.GetInt(3)).ToString
                             Sig(BinaryResources.GetInt(28), st + BinaryResources.GetInt(3)) =
-                                Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_gDSTAB, BinaryResources.GetInt(3)).ToString
+                                Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_gDSTAB, BinaryResources.GetInt(3)).ToString
                             Sig(BinaryResources.GetInt(14), st + BinaryResources.GetInt(3)) =
-                                Math.Round(SoilCodeDefaults.Columns(DC).S(SC).F_gSTAB, BinaryResources.GetInt(3)).ToString
+                                Math.Round(SoilCodeDefaults.Columns(DC).Cases(SC).F_gSTAB, BinaryResources.GetInt(3)).ToString
                         Else
                             Sig(BinaryResources.GetInt(1), st + BinaryResources.GetInt(3)) = st.ToString
                             Sig(BinaryResources.GetInt(0), st + BinaryResources.GetInt(3)) = SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Name
-                            Sig(BinaryResources.GetInt(3), st + BinaryResources.GetInt(3)) = SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).Name
-                            Sig(BinaryResources.GetInt(2), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_Fr, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(15), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_C, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(16), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_Su, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(17), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_EQ, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(18), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_LP, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(19), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_LV, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(20), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_ANCH_P, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(21), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_ANCH_T, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(22), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_DriveEarth, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(23), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_RES, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(24), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_WaterDR, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(25), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_WaterRES, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(26), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_HYDgDST, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(27), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_HYDgSTAB, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(28), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_gDSTAB, BinaryResources.GetInt(3)).ToString
-                            Sig(BinaryResources.GetInt(14), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).S(BinaryResources.GetInt(1)).F_gSTAB, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(3), st + BinaryResources.GetInt(3)) = SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).Name
+                            Sig(BinaryResources.GetInt(2), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_Fr, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(15), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_C, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(16), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_Su, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(17), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_EQ, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(18), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_LP, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(19), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_LV, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(20), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_ANCH_P, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(21), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_ANCH_T, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(22), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_DriveEarth, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(23), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_RES, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(24), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_WaterDR, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(25), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_WaterRES, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(26), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_HYDgDST, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(27), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_HYDgSTAB, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(28), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_gDSTAB, BinaryResources.GetInt(3)).ToString
+                            Sig(BinaryResources.GetInt(14), st + BinaryResources.GetInt(3)) = Math.Round(SoilCodeDefaults.Columns(BinaryResources.GetInt(1)).Cases(BinaryResources.GetInt(1)).F_gSTAB, BinaryResources.GetInt(3)).ToString
                         End If
 
                     Next

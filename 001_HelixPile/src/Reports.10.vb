@@ -291,10 +291,10 @@ Partial Module Reports
                     ' For section type 9 the concrete and reinforcement strengths are not printed.
                     If (C.Type <> 9) Then
                         ' Decimals follow GeneralInfo.RoundF, not a fixed count.
-                        SECTION_TEXT = "Concrete strength f'c= " & Math.Round(C.Fc, Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitFy
+                        SECTION_TEXT = "Concrete strength f'c= " & Math.Round(C.ConcreteStrength, Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitFy
                         .addLine(0, SECTION_TEXT, SECTION_TEXT_FONT)
 
-                        SECTION_TEXT = "Reinforcement strength f'yr= " & Math.Round(C.Fy, Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitFy
+                        SECTION_TEXT = "Reinforcement strength f'yr= " & Math.Round(C.SteelYieldStrength, Project3D.GeneralInfo.RoundF) & " " & GeneralInfo.UnitFy
                         .addLine(0, SECTION_TEXT, SECTION_TEXT_FONT)
                     End If
 

@@ -510,8 +510,8 @@ exitThisLoop:
                     TableString(3, i0) = Me.Rebars(i).Elongation
                     TableString(2, i0) = Math.Round(Me.Rebars(i).Width, 2)
                 Else
-                    TableString(3, i0) = Math.Round(Me.Rebars(i).NodeMaterial.D, CountryLookup.Project3D.GeneralInfo.ah)
-                    TableString(2, i0) = Math.Round(Me.Rebars(i).NodeMaterial.Ast, CountryLookup.Project3D.GeneralInfo.ae)
+                    TableString(3, i0) = Math.Round(Me.Rebars(i).NodeMaterial.Diameter, CountryLookup.Project3D.GeneralInfo.ah)
+                    TableString(2, i0) = Math.Round(Me.Rebars(i).NodeMaterial.SteelArea, CountryLookup.Project3D.GeneralInfo.ae)
                 End If
 
             Next

@@ -51,8 +51,8 @@ Partial Module SectionAnalysis
                 j = i + InsertRow
                 TheR(0, j) = i + 1
                 TheR(1, j) = Me.Rebars(i).NodeMaterial.Name
-                TheR(BinaryResources.GetInt(3), j) = System.Math.Round(Me.Rebars(i).NodeMaterial.D, CountryLookup.Project3D.GeneralInfo.ah)
-                TheR(BinaryResources.GetInt(2), j) = System.Math.Round(Me.Rebars(i).NodeMaterial.Ast, CountryLookup.Project3D.GeneralInfo.ae + 1)
+                TheR(BinaryResources.GetInt(3), j) = System.Math.Round(Me.Rebars(i).NodeMaterial.Diameter, CountryLookup.Project3D.GeneralInfo.ah)
+                TheR(BinaryResources.GetInt(2), j) = System.Math.Round(Me.Rebars(i).NodeMaterial.SteelArea, CountryLookup.Project3D.GeneralInfo.ae + 1)
                 TheR(BinaryResources.GetInt(15), j) = System.Math.Round(Me.Rebars(i).X, CountryLookup.Project3D.GeneralInfo.ah)
                 TheR(BinaryResources.GetInt(16), j) = System.Math.Round(Me.Rebars(i).Y, CountryLookup.Project3D.GeneralInfo.ah)
             Next
@@ -383,14 +383,14 @@ Partial Module SectionAnalysis
             Dim Ast As Double = 0
             If Me.Rebars IsNot Nothing Then
                 For j As Integer = 0 To Me.Rebars.GetUpperBound(0)
-                    Ast += Me.Rebars(j).NodeMaterial.Ast
+                    Ast += Me.Rebars(j).NodeMaterial.SteelArea
                 Next
             End If
             Dim Asti As Double, Afy As Double, fy2 As Double = 0
 
             If Me.SecondaryRebars IsNot Nothing Then
                 For j As Integer = 0 To Me.SecondaryRebars.GetUpperBound(0)
-                    Asti += Me.SecondaryRebars(j).NodeMaterial.Ast
+                    Asti += Me.SecondaryRebars(j).NodeMaterial.SteelArea
                     Afy += Me.SecondaryRebars(j).Compression
                 Next
             End If

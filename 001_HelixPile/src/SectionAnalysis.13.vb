@@ -14,7 +14,7 @@ Partial Module SectionAnalysis
             Dim dr As Double
             If Not Me.Rebars Is Nothing Then
                 For l = 0 To Me.Rebars.GetUpperBound(0)
-                    dr += Me.Rebars(l).NodeMaterial.Ast
+                    dr += Me.Rebars(l).NodeMaterial.SteelArea
                 Next
             End If
 
@@ -22,7 +22,7 @@ Partial Module SectionAnalysis
             Dim drn As Double
             If Not Me.SecondaryRebars Is Nothing Then
                 For l = 0 To Me.SecondaryRebars.GetUpperBound(0)
-                    drnc += Me.SecondaryRebars(l).NodeMaterial.Ast
+                    drnc += Me.SecondaryRebars(l).NodeMaterial.SteelArea
                     drn += Me.SecondaryRebars(l).Compression
                 Next
             End If
@@ -78,7 +78,7 @@ Partial Module SectionAnalysis
                 Dim Es As Double = g.RebarMatIndex(RebarMatIndex).Ec
                 For Each pau In Me.Rebars
                     Dim x As Double = GeometryHelpers.PointDistanceToLine(PlasticPoint.x, PlasticPoint.y, NAD, pau.X, pau.Y)
-                    mi = mi + pau.NodeMaterial.Ast * (Es - EcFactor) * x ^ BinaryResources.GetDouble(11)
+                    mi = mi + pau.NodeMaterial.SteelArea * (Es - EcFactor) * x ^ BinaryResources.GetDouble(11)
                 Next
 
                 EI = EI + mi
@@ -90,12 +90,12 @@ Partial Module SectionAnalysis
         Sub calculateLosesLFRD(ByRef PrestressingChainCLibIndex As MaterialRoutines.Material, ByRef n1 As sNodeCl, ByRef nE As sNodeCl, ByRef Section As SectionModule.ConcreteSection, ByRef PCLibentrylist() As MaterialRoutines.Material, ByRef ConcLibIndex As ProjectInfoHelper.ProjectInfo2)
             Dim SteelProps As MaterialRoutines.Material = New MaterialRoutines.Material
             SteelProps.ElasticModulus = Me.SecondaryRebars(0).Moment
-            SteelProps.CompressiveStrength = Me.SecondaryRebars(0).Weight / Me.SecondaryRebars(0).NodeMaterial.Ast
+            SteelProps.CompressiveStrength = Me.SecondaryRebars(0).Weight / Me.SecondaryRebars(0).NodeMaterial.SteelArea
             SteelProps.YieldStrain = SteelProps.CompressiveStrength / SteelProps.ElasticModulus
 
             Dim Ast As Double
             For r = 0 To Me.SecondaryRebars.GetUpperBound(0)
-                Ast += Me.SecondaryRebars(r).NodeMaterial.Ast
+                Ast += Me.SecondaryRebars(r).NodeMaterial.SteelArea
             Next
 
             Dim Ac As Double
@@ -111,7 +111,7 @@ Partial Module SectionAnalysis
             Dim Ec As Double = ComputeConcreteModulusLRFD(PCLibentrylist(ConcMatIndex).UnitWeight, FcAtJacking, ConcLibIndex)
 
             For n = 0 To Me.SecondaryRebars.GetUpperBound(0)
-                Dim p As Double = Me.SecondaryRebars(n).Tension / Me.SecondaryRebars(n).NodeMaterial.Ast
+                Dim p As Double = Me.SecondaryRebars(n).Tension / Me.SecondaryRebars(n).NodeMaterial.SteelArea
                 Dim PressLoss As Double = CalculatePrestressLossesLRFDaxial(Section.Prestress.PrestressMatType,
                                                              Section.Prestress.ti,
                                                              Section.Prestress.td,
@@ -132,8 +132,8 @@ Partial Module SectionAnalysis
                                                              DistanceBetweenNodes(n1, PlasticPoint),
                                                              True)
 
-                Me.SecondaryRebars(n).Compression = Me.SecondaryRebars(n).Tension - PressLoss * Me.SecondaryRebars(n).NodeMaterial.Ast
-                Me.SecondaryRebars(n).Curvature = Me.SecondaryRebars(n).Compression / Me.SecondaryRebars(n).NodeMaterial.Ast / SteelProps.ElasticModulus
+                Me.SecondaryRebars(n).Compression = Me.SecondaryRebars(n).Tension - PressLoss * Me.SecondaryRebars(n).NodeMaterial.SteelArea
+                Me.SecondaryRebars(n).Curvature = Me.SecondaryRebars(n).Compression / Me.SecondaryRebars(n).NodeMaterial.SteelArea / SteelProps.ElasticModulus
             Next
         End Sub
 
@@ -145,12 +145,12 @@ Partial Module SectionAnalysis
 
             Dim SteelProps As MaterialRoutines.Material = New MaterialRoutines.Material
             SteelProps.ElasticModulus = Me.SecondaryRebars(0).Moment
-            SteelProps.CompressiveStrength = Me.SecondaryRebars(0).Weight / Me.SecondaryRebars(0).NodeMaterial.Ast
+            SteelProps.CompressiveStrength = Me.SecondaryRebars(0).Weight / Me.SecondaryRebars(0).NodeMaterial.SteelArea
             SteelProps.YieldStrain = SteelProps.CompressiveStrength / SteelProps.ElasticModulus
 
             Dim Ast As Double
             For r = 0 To Me.SecondaryRebars.GetUpperBound(0)
-                Ast += Me.SecondaryRebars(r).NodeMaterial.Ast
+                Ast += Me.SecondaryRebars(r).NodeMaterial.SteelArea
             Next
 
             Dim Ac As Double
@@ -165,7 +165,7 @@ Partial Module SectionAnalysis
             Dim Ec As Double = ComputeConcreteModulusLRFD(CountryLookup.Concrete(ConcMatIndex).UnitWeight, FcAtJacking, CountryLookup.Project3D.GeneralInfo)
 
             For n = 0 To Me.SecondaryRebars.GetUpperBound(0)
-                Dim p As Double = Me.SecondaryRebars(n).Tension / Me.SecondaryRebars(n).NodeMaterial.Ast
+                Dim p As Double = Me.SecondaryRebars(n).Tension / Me.SecondaryRebars(n).NodeMaterial.SteelArea
                 If CountryLookup.GeneralInfo.UnitSystem = 1 Then
                     Dim PL As Double = CalculatePrestressLossesLRFDaxial(Section.Prestress.PrestressMatType,
                                                              Section.Prestress.ti,
@@ -187,8 +187,8 @@ Partial Module SectionAnalysis
                                                              DistanceBetweenNodes(n1, PlasticPoint),
                                                              True)
 
-                    Me.SecondaryRebars(n).Compression = Me.SecondaryRebars(n).Tension - PL * Me.SecondaryRebars(n).NodeMaterial.Ast
-                    Me.SecondaryRebars(n).Curvature = Me.SecondaryRebars(n).Compression / Me.SecondaryRebars(n).NodeMaterial.Ast / SteelProps.ElasticModulus
+                    Me.SecondaryRebars(n).Compression = Me.SecondaryRebars(n).Tension - PL * Me.SecondaryRebars(n).NodeMaterial.SteelArea
+                    Me.SecondaryRebars(n).Curvature = Me.SecondaryRebars(n).Compression / Me.SecondaryRebars(n).NodeMaterial.SteelArea / SteelProps.ElasticModulus
                 Else
                     Dim PL As Double = (UnitsConvert1.CrossSectionArea / UnitsConvert1.PoissonRatio) * (CalculatePrestressLossesLRFDaxial(Section.Prestress.PrestressMatType,
                                                              Section.Prestress.ti,
@@ -210,8 +210,8 @@ Partial Module SectionAnalysis
                                                              DistanceBetweenNodes(n1, PlasticPoint) * UnitsConvert1.D,
                                                              True))
 
-                    Me.SecondaryRebars(n).Compression = Me.SecondaryRebars(n).Tension - PL * Me.SecondaryRebars(n).NodeMaterial.Ast
-                    Me.SecondaryRebars(n).Curvature = Me.SecondaryRebars(n).Compression / (Me.SecondaryRebars(n).NodeMaterial.Ast * CountryLookup.GeneralInfo.Span ^ BinaryResources.GetDouble(11)) / (SteelProps.ElasticModulus * CountryLookup.GeneralInfo.Width)
+                    Me.SecondaryRebars(n).Compression = Me.SecondaryRebars(n).Tension - PL * Me.SecondaryRebars(n).NodeMaterial.SteelArea
+                    Me.SecondaryRebars(n).Curvature = Me.SecondaryRebars(n).Compression / (Me.SecondaryRebars(n).NodeMaterial.SteelArea * CountryLookup.GeneralInfo.Span ^ BinaryResources.GetDouble(11)) / (SteelProps.ElasticModulus * CountryLookup.GeneralInfo.Width)
                     Me.SecondaryRebars(n).Compression = Me.SecondaryRebars(n).Compression / CountryLookup.GeneralInfo.Ratio
                 End If
             Next
@@ -381,12 +381,12 @@ Partial Module SectionAnalysis
 
                     Dim ji = Return_MomentArmFromLine(track, dtnc, Y)
 
-                    Dim ghix = Me.Rebars(l).NodeMaterial.Ast * DblTensionSteelProps.ElasticModulus * (BinaryResources.GetDouble(9) - ji / SectionDepth)
+                    Dim ghix = Me.Rebars(l).NodeMaterial.SteelArea * DblTensionSteelProps.ElasticModulus * (BinaryResources.GetDouble(9) - ji / SectionDepth)
                     Dim ghiY = ghix * ji
                     GHI1 += ghix
                     GHI3 += ghiY
 
-                    Dim GHI1a = Me.Rebars(l).NodeMaterial.Ast * DblTensionSteelProps.ElasticModulus * (ji / SectionDepth)
+                    Dim GHI1a = Me.Rebars(l).NodeMaterial.SteelArea * DblTensionSteelProps.ElasticModulus * (ji / SectionDepth)
                     Dim GHI2a = GHI1a * ji
                     GHI2 += GHI1a
                     GHI4 += GHI2a

@@ -229,12 +229,12 @@ Partial Module SectionAnalysis
                         ExtremeBot = ProjPoint.clone : ExtremeTopfd = mind * n1 : hasBot = BinaryResources.GetInt(0)
                         ' maxStrain only counts bars that were an extreme when checked. For
                         ' example, Fy=600 with factor 1 and E=50000 gives 0.012.
-                        NetEpsilon = (laminate.GetFy(bars(c0).NodeMaterial.D) * stressFactor)
+                        NetEpsilon = (laminate.GetFy(bars(c0).NodeMaterial.Diameter) * stressFactor)
                         maxStrain = Math.Max(maxStrain, NetEpsilon / laminate.ElasticModulus)
                     End If
                     If mind * n1 > ExtremeBotfd Then
                         ExtremeTop = ProjPoint.clone : ExtremeBotfd = mind * n1 : hasTop = BinaryResources.GetInt(0)
-                        NetEpsilon = (laminate.GetFy(bars(c0).NodeMaterial.D) * stressFactor)
+                        NetEpsilon = (laminate.GetFy(bars(c0).NodeMaterial.Diameter) * stressFactor)
                         maxStrain = Math.Max(maxStrain, NetEpsilon / laminate.ElasticModulus)
                     End If
                 End If
@@ -252,7 +252,7 @@ Partial Module SectionAnalysis
             A2 = Me.Slice.Contours(BinaryResources.GetInt(0)).area : Ey = (concrete.CompressiveStrength / code.gConc) : Dim S As Double, SS As Double
             If Not IsNothing(Me.Rebars) Then
                 For ij = BinaryResources.GetInt(1) To Me.Rebars.GetUpperBound(BinaryResources.GetInt(1))
-                    Ast = Ast + Me.Rebars(ij).NodeMaterial.Ast
+                    Ast = Ast + Me.Rebars(ij).NodeMaterial.SteelArea
                 Next
             End If
             If section.HasSteelBeams Then
@@ -276,7 +276,7 @@ Partial Module SectionAnalysis
             As0 = Me.Slice.Contours(BinaryResources.GetInt(0)).calcArea
             If Not IsNothing(Me.Rebars) Then
                 For c0 = BinaryResources.GetInt(1) To Me.Rebars.GetUpperBound(BinaryResources.GetInt(1))
-                    Ast = Ast + Me.Rebars(c0).NodeMaterial.Ast
+                    Ast = Ast + Me.Rebars(c0).NodeMaterial.SteelArea
                 Next
             End If
             ' Indexes SteelBeams by slice position, so it expects one beam entry per slice at

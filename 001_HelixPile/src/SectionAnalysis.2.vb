@@ -51,7 +51,7 @@ ByRef IncludeArmirozamov As Boolean _
                 RC = diameter * Math.Cos(angle / BinaryResources.GetDouble(11))
                 SetReinforcement_Circular(beam, BinaryResources.GetDouble(17) * RC, centerX, centerY)
                 Dim cover As Double = BinaryResources.GetDouble(9)
-                AddNewShearReinforcementCircular(RC - beam.RSbot(BinaryResources.GetInt(1)).C * BinaryResources.GetDouble(11) * cover + beam.RStop(BinaryResources.GetInt(1)).R.D * cover + beam.ShearRebar.Diameter * cover, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), beam.ShearRebar)
+                AddNewShearReinforcementCircular(RC - beam.RSbot(BinaryResources.GetInt(1)).CentreCoord * BinaryResources.GetDouble(11) * cover + beam.RStop(BinaryResources.GetInt(1)).Bar.D * cover + beam.ShearRebar.Diameter * cover, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), beam.ShearRebar)
             End If
 
         End Sub
@@ -122,7 +122,7 @@ ByRef DefineReinforcement As Boolean, _
             If DefineReinforcement = True Then
                 SetReinforcement_Circular(beam, Radius, centerX, centerY)
                 Dim cover As Double = BinaryResources.GetDouble(9)
-                AddNewShearReinforcementCircular(diameter - beam.RSbot(BinaryResources.GetInt(1)).C * BinaryResources.GetDouble(11) * cover + beam.RStop(BinaryResources.GetInt(1)).R.D * cover + beam.ShearRebar.Diameter * cover, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), beam.ShearRebar)
+                AddNewShearReinforcementCircular(diameter - beam.RSbot(BinaryResources.GetInt(1)).CentreCoord * BinaryResources.GetDouble(11) * cover + beam.RStop(BinaryResources.GetInt(1)).Bar.D * cover + beam.ShearRebar.Diameter * cover, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), beam.ShearRebar)
             End If
 
         End Sub
@@ -172,11 +172,11 @@ ByRef DefineReinforcement As Boolean, _
                 ' overhangs get no reinforcement here.
                 SetReinforcement_Rectangle(beam, web_pos, h, BinaryResources.GetDouble(8))
                 PlaceMinimumReinforcement_Rectangle(beam, web_pos, h, BinaryResources.GetDouble(8))
-                AddNewShearReinforcementRectVertical(-web_pos, +web_pos, h, BinaryResources.GetDouble(8), beam.ShearRebar, beam.RSbot(BinaryResources.GetInt(1)).C * cover)
+                AddNewShearReinforcementRectVertical(-web_pos, +web_pos, h, BinaryResources.GetDouble(8), beam.ShearRebar, beam.RSbot(BinaryResources.GetInt(1)).CentreCoord * cover)
                 ' Internal legs are added only when HasStirrups is set and N_stirrup_legs equals
                 ' the compared value. The same RSbot cover offset is used as for the outer
                 ' stirrup.
-                If HasStirrups = True And beam.N_stirrup_legs = BinaryResources.GetDouble(15) Then PositionInternalShearReinforcementLegs(beam, beam.RSbot(BinaryResources.GetInt(1)).C * cover, -web_pos * BinaryResources.GetDouble(17), web_pos * BinaryResources.GetDouble(17), h, BinaryResources.GetDouble(8))
+                If HasStirrups = True And beam.N_stirrup_legs = BinaryResources.GetDouble(15) Then PositionInternalShearReinforcementLegs(beam, beam.RSbot(BinaryResources.GetInt(1)).CentreCoord * cover, -web_pos * BinaryResources.GetDouble(17), web_pos * BinaryResources.GetDouble(17), h, BinaryResources.GetDouble(8))
             End If
 
         End Sub
@@ -225,8 +225,8 @@ ByRef DefineReinforcement As Boolean, _
 
                 SetReinforcement_Rectangle(beam, web_pos, h, BinaryResources.GetDouble(8))
                 PlaceMinimumReinforcement_Rectangle(beam, web_pos, h, BinaryResources.GetDouble(8))
-                AddNewShearReinforcementRectVertical(-web_pos, +web_pos, h, BinaryResources.GetDouble(8), beam.ShearRebar, beam.RSbot(BinaryResources.GetInt(1)).C * cover)
-                If HasStirrups = True And beam.N_stirrup_legs = BinaryResources.GetDouble(15) Then PositionInternalShearReinforcementLegs(beam, beam.RSbot(BinaryResources.GetInt(1)).C * cover, -web_pos * BinaryResources.GetDouble(17), web_pos * BinaryResources.GetDouble(17), h, BinaryResources.GetDouble(8))
+                AddNewShearReinforcementRectVertical(-web_pos, +web_pos, h, BinaryResources.GetDouble(8), beam.ShearRebar, beam.RSbot(BinaryResources.GetInt(1)).CentreCoord * cover)
+                If HasStirrups = True And beam.N_stirrup_legs = BinaryResources.GetDouble(15) Then PositionInternalShearReinforcementLegs(beam, beam.RSbot(BinaryResources.GetInt(1)).CentreCoord * cover, -web_pos * BinaryResources.GetDouble(17), web_pos * BinaryResources.GetDouble(17), h, BinaryResources.GetDouble(8))
             End If
 
         End Sub
@@ -294,8 +294,8 @@ ByRef DefineReinforcement As Boolean, _
                 Dim cover As Double = BinaryResources.GetDouble(9)
                 SetReinforcement_Rectangle(beam, web_pos, h, BinaryResources.GetDouble(8))
                 PlaceMinimumReinforcement_Rectangle(beam, web_pos, h, BinaryResources.GetDouble(8))
-                AddNewShearReinforcementRectVertical(-web_pos, +web_pos, h, BinaryResources.GetDouble(8), beam.ShearRebar, beam.RSbot(BinaryResources.GetInt(1)).C * cover)
-                If HasStirrups = True And beam.N_stirrup_legs = BinaryResources.GetDouble(15) Then PositionInternalShearReinforcementLegs(beam, beam.RSbot(BinaryResources.GetInt(1)).C * cover, -web_pos * BinaryResources.GetDouble(17), web_pos * BinaryResources.GetDouble(17), h, BinaryResources.GetDouble(8))
+                AddNewShearReinforcementRectVertical(-web_pos, +web_pos, h, BinaryResources.GetDouble(8), beam.ShearRebar, beam.RSbot(BinaryResources.GetInt(1)).CentreCoord * cover)
+                If HasStirrups = True And beam.N_stirrup_legs = BinaryResources.GetDouble(15) Then PositionInternalShearReinforcementLegs(beam, beam.RSbot(BinaryResources.GetInt(1)).CentreCoord * cover, -web_pos * BinaryResources.GetDouble(17), web_pos * BinaryResources.GetDouble(17), h, BinaryResources.GetDouble(8))
 
             End If
 

@@ -149,73 +149,73 @@ Partial Module SectionAnalysis
             Reinforcement_Reset()
         End Sub
         Public Sub SetReinforcement_Rectangle(ByRef sv As SectionModule.ConcreteSection, ByRef h As Double, ByRef b As Double)
-            Dim beta As Double = sv.RSbot(BinaryResources.GetInt(1)).C * BinaryResources.GetDouble(9)
+            Dim beta As Double = sv.RSbot(BinaryResources.GetInt(1)).CentreCoord * BinaryResources.GetDouble(9)
             Dim h1 As Double = h - beta
             Dim b1 As Double = b - beta
             'reinforcement
             Dim n As Integer
             If sv.RStop IsNot Nothing Then
                 For i = BinaryResources.GetInt(1) To sv.RStop.GetUpperBound(BinaryResources.GetInt(1))
-                    n = sv.RStop(i).N
+                    n = sv.RStop(i).Position2
                     If n > BinaryResources.GetInt(0) Then
-                        Add_ReinforcementLine(-h1, h1, b1, b1, sv.RStop(i).R, n, "", Rebars, BinaryResources.GetInt(1))
+                        Add_ReinforcementLine(-h1, h1, b1, b1, sv.RStop(i).Bar, n, "", Rebars, BinaryResources.GetInt(1))
                     End If
                 Next
             End If
             If sv.RSbot IsNot Nothing Then
                 For i = BinaryResources.GetInt(1) To sv.RSbot.GetUpperBound(BinaryResources.GetInt(1))
-                    n = sv.RSbot(i).N
+                    n = sv.RSbot(i).Position2
                     If n > BinaryResources.GetInt(0) Then
-                        Add_ReinforcementLine(-h1, h1, -b1, -b1, sv.RSbot(i).R, n, "", Rebars, BinaryResources.GetInt(1))
+                        Add_ReinforcementLine(-h1, h1, -b1, -b1, sv.RSbot(i).Bar, n, "", Rebars, BinaryResources.GetInt(1))
                     End If
                 Next
             End If
             Dim h2 As Double
             If sv.RSleft IsNot Nothing Then
                 For i = BinaryResources.GetInt(1) To sv.RSleft.GetUpperBound(BinaryResources.GetInt(1))
-                    n = sv.RSleft(i).N
+                    n = sv.RSleft(i).Position2
                     If n > BinaryResources.GetInt(0) Then
                         h2 = b1 * BinaryResources.GetDouble(11) / (n + BinaryResources.GetInt(0))
-                        Add_ReinforcementLine(-h1, -h1, -b1 + h2, b1 - h2, sv.RSleft(i).R, n, "", Rebars, BinaryResources.GetInt(1))
+                        Add_ReinforcementLine(-h1, -h1, -b1 + h2, b1 - h2, sv.RSleft(i).Bar, n, "", Rebars, BinaryResources.GetInt(1))
                     ElseIf n = BinaryResources.GetInt(0) Then
-                        Add_ReinforcementLine(-h1, -h1, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), sv.RSleft(i).R, n, "", Rebars, BinaryResources.GetInt(1))
+                        Add_ReinforcementLine(-h1, -h1, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), sv.RSleft(i).Bar, n, "", Rebars, BinaryResources.GetInt(1))
                     End If
                 Next
             End If
             If sv.RSright IsNot Nothing Then
                 For i = BinaryResources.GetInt(1) To sv.RSright.GetUpperBound(BinaryResources.GetInt(1))
-                    n = sv.RSright(i).N
+                    n = sv.RSright(i).Position2
                     If n > BinaryResources.GetInt(0) Then
                         h2 = b1 * BinaryResources.GetDouble(11) / (n + BinaryResources.GetInt(0))
-                        Add_ReinforcementLine(h1, h1, -b1 + h2, b1 - h2, sv.RSright(i).R, n, "", Rebars, BinaryResources.GetInt(1))
+                        Add_ReinforcementLine(h1, h1, -b1 + h2, b1 - h2, sv.RSright(i).Bar, n, "", Rebars, BinaryResources.GetInt(1))
                     ElseIf n = BinaryResources.GetInt(0) Then
-                        Add_ReinforcementLine(h1, h1, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), sv.RSright(i).R, n, "", Rebars, BinaryResources.GetInt(1))
+                        Add_ReinforcementLine(h1, h1, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), sv.RSright(i).Bar, n, "", Rebars, BinaryResources.GetInt(1))
                     End If
                 Next
             End If
         End Sub
         Public Sub SetReinforcement_Rectangle(ByRef sv As SectionModule.ConcreteSection, ByRef b As Double, ByRef h As Double, ByRef beta As Double)
             Dim beta2 As Double = BinaryResources.GetDouble(9)
-            Dim h1 As Double = sv.RSbot(BinaryResources.GetInt(1)).C * beta2
+            Dim h1 As Double = sv.RSbot(BinaryResources.GetInt(1)).CentreCoord * beta2
             Dim b1 As Double = b - h1
             Dim h2 As Double
             'reinforcement
             Dim n As Integer
             If sv.RStop IsNot Nothing Then
                 For i = BinaryResources.GetInt(1) To sv.RStop.GetUpperBound(BinaryResources.GetInt(1))
-                    n = sv.RStop(i).N
-                    h2 = h - sv.RStop(i).C * beta2
+                    n = sv.RStop(i).Position2
+                    h2 = h - sv.RStop(i).CentreCoord * beta2
                     If n > BinaryResources.GetInt(0) Then
-                        Add_ReinforcementLine(-b1, b1, h2, h2, sv.RStop(i).R, n, "", Rebars, BinaryResources.GetInt(1))
+                        Add_ReinforcementLine(-b1, b1, h2, h2, sv.RStop(i).Bar, n, "", Rebars, BinaryResources.GetInt(1))
                     End If
                 Next
             End If
             If sv.RSbot IsNot Nothing Then
                 For i = BinaryResources.GetInt(1) To sv.RSbot.GetUpperBound(BinaryResources.GetInt(1))
-                    n = sv.RSbot(i).N
-                    h2 = beta + sv.RSbot(i).C * beta2
+                    n = sv.RSbot(i).Position2
+                    h2 = beta + sv.RSbot(i).CentreCoord * beta2
                     If n > BinaryResources.GetInt(0) Then
-                        Add_ReinforcementLine(-b1, b1, h2, h2, sv.RSbot(i).R, n, "", Rebars, BinaryResources.GetInt(1))
+                        Add_ReinforcementLine(-b1, b1, h2, h2, sv.RSbot(i).Bar, n, "", Rebars, BinaryResources.GetInt(1))
                     End If
                 Next
             End If
@@ -224,29 +224,29 @@ Partial Module SectionAnalysis
             Dim hm3 As Double
             If sv.RSleft IsNot Nothing Then
                 For i = BinaryResources.GetInt(1) To sv.RSleft.GetUpperBound(BinaryResources.GetInt(1))
-                    n = sv.RSleft(i).N
+                    n = sv.RSleft(i).Position2
                     If n > BinaryResources.GetInt(0) Then
                         l = (h - beta) * BinaryResources.GetDouble(11) / (n + BinaryResources.GetInt(0))
-                        Add_ReinforcementLine(-b1, -b1, h - l, beta + l, sv.RSleft(i).R, n, "", Rebars, BinaryResources.GetInt(1))
+                        Add_ReinforcementLine(-b1, -b1, h - l, beta + l, sv.RSleft(i).Bar, n, "", Rebars, BinaryResources.GetInt(1))
                     ElseIf n = BinaryResources.GetInt(0) Then
                         hm3 = BinaryResources.GetDouble(17) * (h + beta)
                         h3 = BinaryResources.GetDouble(17) * (h + beta)
-                        Add_ReinforcementLine(-b1, -b1, hm3, h3, sv.RSleft(i).R, n, "", Rebars, BinaryResources.GetInt(1))
+                        Add_ReinforcementLine(-b1, -b1, hm3, h3, sv.RSleft(i).Bar, n, "", Rebars, BinaryResources.GetInt(1))
                     End If
                 Next
             End If
             If sv.RSright IsNot Nothing Then
                 For i = BinaryResources.GetInt(1) To sv.RSright.GetUpperBound(BinaryResources.GetInt(1))
-                    n = sv.RSright(i).N
+                    n = sv.RSright(i).Position2
                     If n > BinaryResources.GetInt(0) Then
                         l = (h - beta) * BinaryResources.GetDouble(11) / (n + BinaryResources.GetInt(0))
                         h3 = h - l
                         hm3 = beta + l
-                        Add_ReinforcementLine(b1, b1, h3, hm3, sv.RSright(i).R, n, "", Rebars, BinaryResources.GetInt(1))
+                        Add_ReinforcementLine(b1, b1, h3, hm3, sv.RSright(i).Bar, n, "", Rebars, BinaryResources.GetInt(1))
                     ElseIf n = BinaryResources.GetInt(0) Then
                         hm3 = BinaryResources.GetDouble(17) * (h + beta)
                         h3 = BinaryResources.GetDouble(17) * (h + beta)
-                        Add_ReinforcementLine(b1, b1, hm3, h3, sv.RSright(i).R, n, "", Rebars, BinaryResources.GetInt(1))
+                        Add_ReinforcementLine(b1, b1, hm3, h3, sv.RSright(i).Bar, n, "", Rebars, BinaryResources.GetInt(1))
                     End If
                 Next
             End If
@@ -254,36 +254,36 @@ Partial Module SectionAnalysis
         Public Sub PlaceMinimumReinforcement_Rectangle(ByRef sv As SectionModule.ConcreteSection, ByRef b As Double, ByRef h As Double, ByRef beta As Double)
             Dim br As SlabDesign.Rebar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "201")
             Dim beta2 As Double = BinaryResources.GetDouble(9)
-            Dim h1 As Double = sv.RSbot(BinaryResources.GetInt(1)).C * beta2
+            Dim h1 As Double = sv.RSbot(BinaryResources.GetInt(1)).CentreCoord * beta2
             Dim b1 As Double = b - h1
-            If sv.RSbot(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(8) And sv.RStop(BinaryResources.GetInt(1)).N > BinaryResources.GetDouble(8) Then
-                sv.RSbot(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(11)
-                sv.RSbot(BinaryResources.GetInt(1)).R = br
-                Add_ReinforcementLine(-b1, b1, beta + h1, beta + h1, sv.RSbot(BinaryResources.GetInt(1)).R, BinaryResources.GetInt(3), "", Rebars, BinaryResources.GetInt(1))
+            If sv.RSbot(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(8) And sv.RStop(BinaryResources.GetInt(1)).Position2 > BinaryResources.GetDouble(8) Then
+                sv.RSbot(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(11)
+                sv.RSbot(BinaryResources.GetInt(1)).Bar = br
+                Add_ReinforcementLine(-b1, b1, beta + h1, beta + h1, sv.RSbot(BinaryResources.GetInt(1)).Bar, BinaryResources.GetInt(3), "", Rebars, BinaryResources.GetInt(1))
             End If
-            If sv.RSbot(BinaryResources.GetInt(1)).N > BinaryResources.GetDouble(8) And sv.RStop(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(8) Then
-                sv.RStop(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(11)
-                sv.RStop(BinaryResources.GetInt(1)).R = br
-                Add_ReinforcementLine(-b1, b1, h - h1, h - h1, sv.RStop(BinaryResources.GetInt(1)).R, BinaryResources.GetInt(3), "", Rebars, BinaryResources.GetInt(1))
+            If sv.RSbot(BinaryResources.GetInt(1)).Position2 > BinaryResources.GetDouble(8) And sv.RStop(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(8) Then
+                sv.RStop(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(11)
+                sv.RStop(BinaryResources.GetInt(1)).Bar = br
+                Add_ReinforcementLine(-b1, b1, h - h1, h - h1, sv.RStop(BinaryResources.GetInt(1)).Bar, BinaryResources.GetInt(3), "", Rebars, BinaryResources.GetInt(1))
             End If
         End Sub
         Public Sub PlaceMinimumReinforcement_Rectangle(ByRef sv As SectionModule.ConcreteSection, ByRef b As Double, ByRef h As Double)
             Dim br As SlabDesign.Rebar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "128")
             Dim beta2 As Double = BinaryResources.GetDouble(9)
-            Dim h1 As Double = sv.RSbot(BinaryResources.GetInt(1)).C * beta2
+            Dim h1 As Double = sv.RSbot(BinaryResources.GetInt(1)).CentreCoord * beta2
             Dim b1 As Double = b - h1
             Dim h2 As Double = h - h1
-            If sv.RSbot(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(8) And sv.RStop(BinaryResources.GetInt(1)).N > BinaryResources.GetDouble(8) Then
+            If sv.RSbot(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(8) And sv.RStop(BinaryResources.GetInt(1)).Position2 > BinaryResources.GetDouble(8) Then
                 'insert rebars
-                sv.RSbot(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(11)
-                sv.RSbot(BinaryResources.GetInt(1)).R = br
-                Add_ReinforcementLine(-b1, b1, -h2, -h2, sv.RSbot(BinaryResources.GetInt(1)).R, BinaryResources.GetInt(3), "", Rebars, BinaryResources.GetInt(1))
+                sv.RSbot(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(11)
+                sv.RSbot(BinaryResources.GetInt(1)).Bar = br
+                Add_ReinforcementLine(-b1, b1, -h2, -h2, sv.RSbot(BinaryResources.GetInt(1)).Bar, BinaryResources.GetInt(3), "", Rebars, BinaryResources.GetInt(1))
             End If
-            If sv.RSbot(BinaryResources.GetInt(1)).N > BinaryResources.GetDouble(8) And sv.RStop(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(8) Then
+            If sv.RSbot(BinaryResources.GetInt(1)).Position2 > BinaryResources.GetDouble(8) And sv.RStop(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(8) Then
                 'insert rebars
-                sv.RStop(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(11)
-                sv.RStop(BinaryResources.GetInt(1)).R = br
-                Add_ReinforcementLine(-b1, b1, h2, h2, sv.RStop(BinaryResources.GetInt(1)).R, BinaryResources.GetInt(3), "", Rebars, BinaryResources.GetInt(1))
+                sv.RStop(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(11)
+                sv.RStop(BinaryResources.GetInt(1)).Bar = br
+                Add_ReinforcementLine(-b1, b1, h2, h2, sv.RStop(BinaryResources.GetInt(1)).Bar, BinaryResources.GetInt(3), "", Rebars, BinaryResources.GetInt(1))
             End If
 
         End Sub

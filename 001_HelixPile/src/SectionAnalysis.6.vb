@@ -177,7 +177,7 @@ Partial Friend Module SectionAnalysis
             ShearReinf.Boundary.CloseFigure()
 
             Dim Pen As Pen = New Pen(Color.DarkGray)
-            Pen.Width = CSng(Max(BinaryResources.GetDouble(9), ShearReinf.Material.D * Scaling))
+            Pen.Width = CSng(Max(BinaryResources.GetDouble(9), ShearReinf.Material.Diameter * Scaling))
             g.DrawPath(Pen, ShearReinf.Boundary)
 
         End Sub
@@ -233,7 +233,7 @@ Partial Friend Module SectionAnalysis
             ShearReinf.Boundary.CloseFigure()
 
             Dim Pen = New Pen(Color.DarkGray)
-            Pen.Width = CSng(Max(BinaryResources.GetDouble(9), ShearReinf.Material.D * Scaling))
+            Pen.Width = CSng(Max(BinaryResources.GetDouble(9), ShearReinf.Material.Diameter * Scaling))
             g.DrawPath(Pen, ShearReinf.Boundary)
 
         End Sub
@@ -367,9 +367,9 @@ Partial Friend Module SectionAnalysis
             If Rebars IsNot Nothing Then
                 dia2 = BinaryResources.GetDouble(9)
                 For i = BinaryResources.GetInt(1) To Rebars.GetUpperBound(BinaryResources.GetInt(1)) Step BinaryResources.GetInt(0)
-                    FC += Rebars(i).NodeMaterial.Ast * (dia2)
-                    Fx += Rebars(i).NodeMaterial.Ast * (dia2) * Rebars(i).X * (Fyd - Fcd)
-                    Fy += Rebars(i).NodeMaterial.Ast * (dia2) * Rebars(i).Y * (Fyd - Fcd)
+                    FC += Rebars(i).NodeMaterial.SteelArea * (dia2)
+                    Fx += Rebars(i).NodeMaterial.SteelArea * (dia2) * Rebars(i).X * (Fyd - Fcd)
+                    Fy += Rebars(i).NodeMaterial.SteelArea * (dia2) * Rebars(i).Y * (Fyd - Fcd)
                 Next
             End If
 

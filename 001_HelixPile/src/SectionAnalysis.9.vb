@@ -437,13 +437,13 @@ Partial Friend Module SectionAnalysis
 
             If Not (Me.Rebars Is Nothing) Then
                 For countB = 0 To Me.Rebars.GetUpperBound(0)
-                    tAsB = tAsB + Me.Rebars(countB).NodeMaterial.Ast
+                    tAsB = tAsB + Me.Rebars(countB).NodeMaterial.SteelArea
                 Next
             End If
 
             If Not (Me.SecondaryRebars Is Nothing) Then
                 For countD = 0 To Me.SecondaryRebars.GetUpperBound(0)
-                    tAsD = tAsD + Me.SecondaryRebars(countD).NodeMaterial.Ast
+                    tAsD = tAsD + Me.SecondaryRebars(countD).NodeMaterial.SteelArea
                     tfs = tfs + Me.SecondaryRebars(countD).Compression
                 Next
             End If
@@ -480,13 +480,13 @@ Partial Friend Module SectionAnalysis
 
             If Not (Me.Rebars Is Nothing) Then
                 For countB = 0 To Me.Rebars.GetUpperBound(0)
-                    tAsB = tAsB + Me.Rebars(countB).NodeMaterial.Ast
+                    tAsB = tAsB + Me.Rebars(countB).NodeMaterial.SteelArea
                 Next
             End If
 
             If Not (Me.SecondaryRebars Is Nothing) Then
                 For countD = 0 To Me.SecondaryRebars.GetUpperBound(0)
-                    tAsD = tAsD + Me.SecondaryRebars(countD).NodeMaterial.Ast
+                    tAsD = tAsD + Me.SecondaryRebars(countD).NodeMaterial.SteelArea
                     tfs = tfs + Me.SecondaryRebars(countD).Compression
                 Next
             End If

@@ -462,18 +462,18 @@ Partial Module SectionAnalysis
                 If Not UseSingleLayer Then
                     SetReinforcement_Rectangle(mysection, halfWidth, halfHeight)
                     PlaceMinimumReinforcement_Rectangle(mysection, halfWidth, halfHeight)
-                    AddNewShearReinforcementRectVertical(-halfWidth, halfWidth, halfHeight, -halfHeight, mysection.ShearRebar, mysection.RSbot(BinaryResources.GetInt(1)).C * unitFactor)
+                    AddNewShearReinforcementRectVertical(-halfWidth, halfWidth, halfHeight, -halfHeight, mysection.ShearRebar, mysection.RSbot(BinaryResources.GetInt(1)).CentreCoord * unitFactor)
                     If Me.HasStirrups And mysection.N_stirrup_legs = BinaryResources.GetDouble(15) Then
-                        PositionInternalShearReinforcementLegs(mysection, mysection.RSbot(BinaryResources.GetInt(1)).C * unitFactor, -halfWidth, halfWidth, halfHeight, -halfHeight)
+                        PositionInternalShearReinforcementLegs(mysection, mysection.RSbot(BinaryResources.GetInt(1)).CentreCoord * unitFactor, -halfWidth, halfWidth, halfHeight, -halfHeight)
                     End If
                     If If(Me.HasStirrups, 1, 0) = BinaryResources.GetInt(1) And mysection.N_stirrup_legs = BinaryResources.GetDouble(15) Then
-                        PositionInternalShearReinforcementLegs(mysection, mysection.RSbot(BinaryResources.GetInt(1)).C * unitFactor, -halfWidth, halfWidth, halfHeight, -halfHeight)
-                        PositionInternalHorizontalShearReinforcementLegs(mysection, mysection.RSbot(BinaryResources.GetInt(1)).C * unitFactor, -halfWidth, halfWidth, halfHeight, -halfHeight)
+                        PositionInternalShearReinforcementLegs(mysection, mysection.RSbot(BinaryResources.GetInt(1)).CentreCoord * unitFactor, -halfWidth, halfWidth, halfHeight, -halfHeight)
+                        PositionInternalHorizontalShearReinforcementLegs(mysection, mysection.RSbot(BinaryResources.GetInt(1)).CentreCoord * unitFactor, -halfWidth, halfWidth, halfHeight, -halfHeight)
                     End If
                 ElseIf mysection.RStop IsNot Nothing Then
-                    Dim BarCount As Integer = CInt(mysection.RStop(BinaryResources.GetInt(1)).N)
+                    Dim BarCount As Integer = CInt(mysection.RStop(BinaryResources.GetInt(1)).Position2)
                     If BarCount >= BinaryResources.GetInt(0) Then
-                        Add_ReinforcementLine(-Width, Width, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), mysection.RStop(BinaryResources.GetInt(1)).R, BarCount, TextDecoder.Decode("", 59358), Me.Rebars, BinaryResources.GetInt(1))
+                        Add_ReinforcementLine(-Width, Width, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), mysection.RStop(BinaryResources.GetInt(1)).Bar, BarCount, TextDecoder.Decode("", 59358), Me.Rebars, BinaryResources.GetInt(1))
                     End If
                 End If
             End If
@@ -497,7 +497,7 @@ Partial Module SectionAnalysis
                 SetReinforcement_Circular(mysection, radius, CenterX, CenterY)
                 Dim CoreDiameter As Double
                 Dim unitFactor As Double = BinaryResources.GetDouble(9)
-                CoreDiameter = Diameter - mysection.RSbot(BinaryResources.GetInt(1)).C * BinaryResources.GetDouble(11) * unitFactor + mysection.RStop(BinaryResources.GetInt(1)).R.Diameter * unitFactor + mysection.ShearRebar.Diameter * unitFactor
+                CoreDiameter = Diameter - mysection.RSbot(BinaryResources.GetInt(1)).CentreCoord * BinaryResources.GetDouble(11) * unitFactor + mysection.RStop(BinaryResources.GetInt(1)).Bar.Diameter * unitFactor + mysection.ShearRebar.Diameter * unitFactor
                 AddNewShearReinforcementCircular(CoreDiameter, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), mysection.ShearRebar)
             End If
         End Sub

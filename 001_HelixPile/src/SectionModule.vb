@@ -142,8 +142,8 @@ Partial Module SectionModule
     Public Function copyReinforcmentLayer(layer As SectionModule.ReinforcementLayer)
 
         Dim copy As New SectionModule.ReinforcementLayer With {.X1 = layer.X1, .Y1 = layer.Y1, .X2 = layer.X2, .Y2 = layer.Y2, .Placement = layer.Placement, .nBars = layer.nBars, .cIsToOuter = layer.cIsToOuter, .Cover = layer.Cover, .ClearCover = layer.ClearCover, .IsCircular = layer.IsCircular}
-        copy.Bar.Ast = layer.Bar.Ast
-        copy.Bar.D = layer.Bar.D
+        copy.Bar.SteelArea = layer.Bar.SteelArea
+        copy.Bar.Diameter = layer.Bar.Diameter
         copy.Bar.Name = layer.Bar.Name
         copy.Bar.Standard = layer.Bar.Standard
 

@@ -43,7 +43,7 @@ Friend Class SectionPlotter
             End If
         ElseIf obj.HasExternalRC Then
             s = 0
-            DpInner = Math.Max(DpInner, obj.ConcreteSection.H)
+            DpInner = Math.Max(DpInner, obj.ConcreteSection.Height)
             If sectionDepth < Lfree + Me.Lembed - tTemp Then
                 Rc = 0
             End If
@@ -64,7 +64,7 @@ Friend Class SectionPlotter
                 pipe.define(pictureBox1, pictureBox1.BackColor, False, 0)
                 pipe.inputDrawdata(DpInner * Du, epsilon2 * Du, obj.PipeThickness * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.Tp * Du)
                 If obj.HasExternalRC Then
-                    pipe.inputDrawdata_RC(Rc * obj.ConcreteSection.H * Du, Rc * obj.ConcreteSection.RStop(0).C * Du, obj.ConcreteSection.RStop(0).N, Rc * obj.ConcreteSection.RStop(0).R.D * Du)
+                    pipe.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.D * Du)
                 End If
                 pipe.rendering(g)
             Case 1
@@ -72,7 +72,7 @@ Friend Class SectionPlotter
                 solidsquare.define(pictureBox1, pictureBox1.BackColor, False, 0)
                 solidsquare.inputDrawdata(DpInner * Du, epsilon2 * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.Tp * Du)
                 If obj.HasExternalRC Then
-                    solidsquare.inputDrawdata_RC(Rc * obj.ConcreteSection.H * Du, Rc * obj.ConcreteSection.RStop(0).C * Du, obj.ConcreteSection.RStop(0).N, Rc * obj.ConcreteSection.RStop(0).R.D * Du)
+                    solidsquare.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.D * Du)
                 End If
                 solidsquare.rendering(g)
             Case 2
@@ -80,7 +80,7 @@ Friend Class SectionPlotter
                 HollowSquare.define(pictureBox1, pictureBox1.BackColor, False, 0)
                 HollowSquare.inputDrawdata(DpInner * Du, epsilon2 * Du, obj.PipeThickness * Du, GroutD * Du, s * epsilon1 * Du, s * obj.ExternalPipe.Tp * Du)
                 If obj.HasExternalRC Then
-                    HollowSquare.inputDrawdata_RC(Rc * obj.ConcreteSection.H * Du, Rc * obj.ConcreteSection.RStop(0).C * Du, obj.ConcreteSection.RStop(0).N, Rc * obj.ConcreteSection.RStop(0).R.D * Du)
+                    HollowSquare.inputDrawdata_RC(Rc * obj.ConcreteSection.Height * Du, Rc * obj.ConcreteSection.RStop(0).CentreCoord * Du, obj.ConcreteSection.RStop(0).Position2, Rc * obj.ConcreteSection.RStop(0).Bar.D * Du)
                 End If
                 HollowSquare.rendering(g)
         End Select
@@ -109,7 +109,7 @@ Friend Class SectionPlotter
         If obj.HasExternalRC = False Then
             Rc = 0
         Else
-            DpInner = Math.Max(DpInner, obj.ConcreteSection.H)
+            DpInner = Math.Max(DpInner, obj.ConcreteSection.Height)
         End If
         If ShowGroutWhEMbdH = False Then
             EmbdH = 0
@@ -126,18 +126,18 @@ Friend Class SectionPlotter
         If obj.SectionType = 2 Then
             Dim solidsquare As New GraphicsHelicalHollowSquareSide
             solidsquare.define(pictureBox1, pictureBox1.BackColor, False, 0)
-            solidsquare.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, obj.PipeThickness * Du, GroutD * Du, EmbdH, s * obj.ExternalPipe.Dp * Du, s * obj.ExternalPipe.Tp * Du, tTemp, Rc * obj.ConcreteSection.H * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
+            solidsquare.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, obj.PipeThickness * Du, GroutD * Du, EmbdH, s * obj.ExternalPipe.Dp * Du, s * obj.ExternalPipe.Tp * Du, tTemp, Rc * obj.ConcreteSection.Height * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
             solidsquare.rendering(g)
         ElseIf obj.SectionType = 1 Then
             Dim pipe As New GraphicsHelicalSolidSquareSide
             pipe.define(pictureBox1, pictureBox1.BackColor, False, 0)
-            pipe.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, GroutD * Du, EmbdH, s * obj.ExternalPipe.Dp * Du, s * obj.ExternalPipe.Tp * Du, tTemp, Rc * obj.ConcreteSection.H * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
+            pipe.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, GroutD * Du, EmbdH, s * obj.ExternalPipe.Dp * Du, s * obj.ExternalPipe.Tp * Du, tTemp, Rc * obj.ConcreteSection.Height * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
             pipe.rendering(g)
         ElseIf obj.SectionType = 0 Then
             'pipe cross section
             Dim pipe As New GraphicsHelicalPipeSide
             pipe.define(pictureBox1, pictureBox1.BackColor, False, 0)
-            pipe.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, obj.PipeThickness * Du, GroutD * Du, EmbdH, s * obj.ExternalPipe.Dp * Du, s * obj.ExternalPipe.Tp * Du, tTemp, Rc * obj.ConcreteSection.H * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
+            pipe.inputDrawdata(obj.PipeDiameter * Du, Lfree, Lembed, sectionRatio, obj.PipeThickness * Du, GroutD * Du, EmbdH, s * obj.ExternalPipe.Dp * Du, s * obj.ExternalPipe.Tp * Du, tTemp, Rc * obj.ConcreteSection.Height * Du, scaleD, scale, obj.InitialOffset, obj.Helices, obj.Nhelix)
             pipe.rendering(g)
         End If
 

@@ -103,8 +103,8 @@ Partial Friend Module SectionPropertyQueries
             newSection.Type = BinaryResources.GetInt(21)
             newSection.Name = name
             newSection.ConcMatIndex = BinaryResources.GetInt(1)
-            newSection.RStop(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(8)
-            newSection.RSbot(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(8)
+            newSection.RStop(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(8)
+            newSection.RSbot(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(8)
             newSection.ShearSpacingVertical = BinaryResources.GetDouble(8)
             newSection.ShearRebar = CountryLookup.Rebars(BinaryResources.GetInt(1))
 

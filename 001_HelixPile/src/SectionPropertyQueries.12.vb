@@ -54,12 +54,12 @@ Partial Module SectionPropertyQueries
             section.FlangeWidth = sideLength
             section.WebThickness = sideLength
             section.Name = String.Format(TextDecoder.Decode("", 62479), sideLength * BinaryResources.GetDouble(85))
-            section.RStop(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(15)
-            section.RStop(BinaryResources.GetInt(1)).C = BinaryResources.GetDouble(245)
-            section.RStop(BinaryResources.GetInt(1)).R = CountryLookup.Rebars(BinaryResources.GetInt(19))
-            section.RSbot(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(15)
-            section.RSbot(BinaryResources.GetInt(1)).C = BinaryResources.GetDouble(245)
-            section.RSbot(BinaryResources.GetInt(1)).R = CountryLookup.Rebars(BinaryResources.GetInt(19))
+            section.RStop(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(15)
+            section.RStop(BinaryResources.GetInt(1)).CentreCoord = BinaryResources.GetDouble(245)
+            section.RStop(BinaryResources.GetInt(1)).Bar = CountryLookup.Rebars(BinaryResources.GetInt(19))
+            section.RSbot(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(15)
+            section.RSbot(BinaryResources.GetInt(1)).CentreCoord = BinaryResources.GetDouble(245)
+            section.RSbot(BinaryResources.GetInt(1)).Bar = CountryLookup.Rebars(BinaryResources.GetInt(19))
             section.ShearSpacingVertical = BinaryResources.GetDouble(97)
             section.ShearRebar = CountryLookup.Rebars(BinaryResources.GetInt(3))
             section.ConcMatIndex = SetFHWAPolyconcreteMarerialFixed(pile, concreteIndex)
@@ -67,11 +67,11 @@ Partial Module SectionPropertyQueries
                 If pile.ExtraData.ContainsKey(TextDecoder.Decode("", 62591)) Then
                     Dim totalSteelArea As Double? = FieldConverter.ConvertFHWAFieldToDeepFND(CDbl(pile.ExtraData(TextDecoder.Decode("", 62591))), TextDecoder.Decode("", 60207), TextDecoder.Decode("", 62372))
                     If totalSteelArea.HasValue AndAlso totalSteelArea.Value > BinaryResources.GetDouble(8) Then
-                        Dim barArea As Double = section.RStop(BinaryResources.GetInt(1)).R.Ast
+                        Dim barArea As Double = section.RStop(BinaryResources.GetInt(1)).Bar.Ast
                         If barArea > BinaryResources.GetDouble(8) Then
                             Dim barCount As Integer = Math.Max(BinaryResources.GetInt(15), Math.Min(BinaryResources.GetInt(42), CInt(totalSteelArea.Value / barArea)))
-                            section.RStop(BinaryResources.GetInt(1)).N = barCount \ BinaryResources.GetInt(3)
-                            section.RSbot(BinaryResources.GetInt(1)).N = barCount - section.RStop(BinaryResources.GetInt(1)).N
+                            section.RStop(BinaryResources.GetInt(1)).Position2 = barCount \ BinaryResources.GetInt(3)
+                            section.RSbot(BinaryResources.GetInt(1)).Position2 = barCount - section.RStop(BinaryResources.GetInt(1)).Position2
                             Console.WriteLine(String.Format(TextDecoder.Decode("", 59239), barCount))
                         End If
                     End If

@@ -59,9 +59,9 @@ Partial Module SectionPropertyQueries
             mSoilSection.Name = String.Format("{0} D={1}in", GeometryHelpers.ConfigTextTwo, H * 12.0)
 
             ' Use 1 layer of longitudinal rebar
-            mSoilSection.RStop(0).N = 10
-            mSoilSection.RStop(0).C = 2.0
-            mSoilSection.RStop(0).R = CountryLookup.Rebars(1)
+            mSoilSection.RStop(0).Position2 = 10
+            mSoilSection.RStop(0).CentreCoord = 2.0
+            mSoilSection.RStop(0).Bar = CountryLookup.Rebars(1)
 
             ' Shear reinforcement
             mSoilSection.ShearSpacingVertical = 8.0
@@ -81,9 +81,9 @@ Partial Module SectionPropertyQueries
                     If valAreast.HasValue AndAlso valAreast.Value > 0.0 Then
 
                         ' Try to change the number of rebar
-                        Dim tmpA = mSoilSection.RStop(0).R.Ast
+                        Dim tmpA = mSoilSection.RStop(0).Bar.Ast
                         If tmpA > 0.0 Then
-                            mSoilSection.RStop(0).N = System.Math.Max(15, System.Math.Min(42, CInt(valAreast.Value / tmpA)))
+                            mSoilSection.RStop(0).Position2 = System.Math.Max(15, System.Math.Min(42, CInt(valAreast.Value / tmpA)))
                         End If
 
                     End If
@@ -178,9 +178,9 @@ Partial Module SectionPropertyQueries
             If mSoilSection IsNot Nothing Then
 
                 mSoilSection.Name = mSoilSection.Name.Replace(GeometryHelpers.ConfigTextTwo, "Auger Cast Pile")
-                mSoilSection.RStop(0).N = System.Math.Max(15, CLng(mSoilSection.RStop(0).N) \ 3)
-                mSoilSection.RStop(0).C = 2.75
-                If CountryLookup.Rebars().Length > 17 Then mSoilSection.RStop(0).R = CountryLookup.Rebars(17)
+                mSoilSection.RStop(0).Position2 = System.Math.Max(15, CLng(mSoilSection.RStop(0).Position2) \ 3)
+                mSoilSection.RStop(0).CentreCoord = 2.75
+                If CountryLookup.Rebars().Length > 17 Then mSoilSection.RStop(0).Bar = CountryLookup.Rebars(17)
 
                 Console.WriteLine(String.Format("Accept FHWA recommendation: {0}", mSoilSection.Name))
 

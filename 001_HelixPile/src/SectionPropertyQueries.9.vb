@@ -164,9 +164,9 @@ Partial Module SectionPropertyQueries
             aCRSection.Type = BinaryResources.GetInt(15)
             aCRSection.Name = String.Format("{0}{1}-CIDH", GeometryHelpers.ConfigTextTwo, d * BinaryResources.GetDouble(85))
             ''assign reinforcement per
-            aCRSection.RStop(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(93) 'dummy value
-            aCRSection.RStop(BinaryResources.GetInt(1)).C = BinaryResources.GetDouble(690) 'dummy value
-            aCRSection.RStop(BinaryResources.GetInt(1)).R = CountryLookup.Rebars(BinaryResources.GetInt(19))
+            aCRSection.RStop(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(93) 'dummy value
+            aCRSection.RStop(BinaryResources.GetInt(1)).CentreCoord = BinaryResources.GetDouble(690) 'dummy value
+            aCRSection.RStop(BinaryResources.GetInt(1)).Bar = CountryLookup.Rebars(BinaryResources.GetInt(19))
             aCRSection.ShearSpacingVertical = BinaryResources.GetDouble(96)
             aCRSection.ShearRebar = CountryLookup.Rebars(BinaryResources.GetInt(3))
             '' default value.
@@ -181,9 +181,9 @@ Partial Module SectionPropertyQueries
                     ''update number of rebars
                     If BilongVal.HasValue Then
                         If BilongVal.Value > BinaryResources.GetDouble(8) Then
-                            Dim aAst = aCRSection.RStop(BinaryResources.GetInt(1)).R.Ast
+                            Dim aAst = aCRSection.RStop(BinaryResources.GetInt(1)).Bar.Ast
                             If aAst > BinaryResources.GetDouble(8) Then
-                                aCRSection.RStop(BinaryResources.GetInt(1)).N = Math.Max(BinaryResources.GetInt(15), Math.Min(BinaryResources.GetInt(42), CInt(BilongVal.Value / aAst)))
+                                aCRSection.RStop(BinaryResources.GetInt(1)).Position2 = Math.Max(BinaryResources.GetInt(15), Math.Min(BinaryResources.GetInt(42), CInt(BilongVal.Value / aAst)))
                             End If
                         End If
                     End If
@@ -216,7 +216,7 @@ Partial Module SectionPropertyQueries
         Dim s As SectionModule.ConcreteSection = (CreateDrilledShaftSection(aBoreHoleTestData, aPMaterial, iRadioButton, concMatIndex, BinaryResources.GetDouble(3)))
         If Not s Is Nothing Then
             s.Name = s.Name.Replace(GeometryHelpers.ConfigTextTwo, "-CCP")
-            s.RStop(BinaryResources.GetInt(1)).N = Math.Max(BinaryResources.GetInt(15), CLng(s.RStop(BinaryResources.GetInt(1)).N) \ BinaryResources.GetInt(3))
+            s.RStop(BinaryResources.GetInt(1)).Position2 = Math.Max(BinaryResources.GetInt(15), CLng(s.RStop(BinaryResources.GetInt(1)).Position2) \ BinaryResources.GetInt(3))
         End If
         Return s
 

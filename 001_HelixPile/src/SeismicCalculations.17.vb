@@ -207,9 +207,9 @@ Partial Module SeismicCalculations
                             If Wall.UseReinforcement = False And Wall.UsePlainConcrete = False Then
                                 DeadWeight_Wall = Wall.Beam.A * SteelDensity / Area12
                             ElseIf Wall.UsePlainConcrete Then
-                                DeadWeight_Wall = Wall.Diaphragm(0).A * ConcreteDensity / Area12
+                                DeadWeight_Wall = Wall.Diaphragm(0).Area * ConcreteDensity / Area12
                             Else
-                                DeadWeight_Wall = ((Wall.Diaphragm(0).A - Wall.Diaphragm(0).RStop(0).N * Wall.Diaphragm(0).RStop(0).R.Ast) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).N * Wall.Diaphragm(0).RStop(0).R.Ast * ResteelSafeStress) / Area12
+                                DeadWeight_Wall = ((Wall.Diaphragm(0).Area - Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast * ResteelSafeStress) / Area12
                             End If
                     End Select
                 Case enuWallType.SheetPile
@@ -229,7 +229,7 @@ Partial Module SeismicCalculations
                         Dim Spacing As Double = Wall.S * Lvl.Scale
                         TotalSecantArea = WallDesign.SecantWall_Area(EmptyArea, GroupArea, Spacing, 1)
                     Else
-                        TotalSecantArea = GeometryHelpers.Area_InteresectingCircles(Wall.Diaphragm(0).H, BinaryResources.GetDouble(17) * Wall.S * Lvl.Scale) * BinaryResources.GetDouble(11)
+                        TotalSecantArea = GeometryHelpers.Area_InteresectingCircles(Wall.Diaphragm(0).Height, BinaryResources.GetDouble(17) * Wall.S * Lvl.Scale) * BinaryResources.GetDouble(11)
                     End If
                     If Wall.UseReinforcement = False And Wall.UsePlainConcrete = False Then
                         DeadWeight_Wall = ((TotalSecantArea - Wall.Beam.A) * ConcreteDensity + Wall.Beam.A * SteelDensity) / Area12
@@ -237,20 +237,20 @@ Partial Module SeismicCalculations
                         DeadWeight_Wall = TotalSecantArea * ConcreteDensity / Area12
                     Else
 
-                        DeadWeight_Wall = ((TotalSecantArea - Wall.Diaphragm(0).RStop(0).N * Wall.Diaphragm(0).RStop(0).R.Ast) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).N * Wall.Diaphragm(0).RStop(0).R.Ast * ResteelSafeStress) / Area12
+                        DeadWeight_Wall = ((TotalSecantArea - Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast * ResteelSafeStress) / Area12
                     End If
                 Case enuWallType.Diaphragm
                     If Wall.UseReinforcement = False And Wall.UsePlainConcrete = False Then
                         DeadWeight_Wall = Wall.Beam.A * SteelDensity / Area12
                     ElseIf Wall.UsePlainConcrete Then
-                        DeadWeight_Wall = Wall.Diaphragm(0).A * ConcreteDensity / Area12
+                        DeadWeight_Wall = Wall.Diaphragm(0).Area * ConcreteDensity / Area12
                     Else
-                        DeadWeight_Wall = ((Wall.Diaphragm(0).A - Wall.Diaphragm(0).RStop(0).N * Wall.Diaphragm(0).RStop(0).R.Ast) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).N * Wall.Diaphragm(0).RStop(0).R.Ast * ResteelSafeStress) / Area12
+                        DeadWeight_Wall = ((Wall.Diaphragm(0).Area - Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast * ResteelSafeStress) / Area12
                     End If
                 Case enuWallType.BlockOfConcrete
-                    DeadWeight_Wall = ((Wall.Diaphragm(0).A - (Wall.Diaphragm(0).RStop(0).N * Wall.Diaphragm(0).RStop(0).R.Ast) - (Wall.Diaphragm(0).RSbot(0).N * Wall.Diaphragm(0).RSbot(0).R.Ast)) * ConcreteDensity + ((Wall.Diaphragm(0).RStop(0).N * Wall.Diaphragm(0).RStop(0).R.Ast) + (Wall.Diaphragm(0).RSbot(0).N * Wall.Diaphragm(0).RSbot(0).R.Ast)) * ResteelSafeStress) / Area12
+                    DeadWeight_Wall = ((Wall.Diaphragm(0).Area - (Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast) - (Wall.Diaphragm(0).RSbot(0).Position2 * Wall.Diaphragm(0).RSbot(0).Bar.Ast)) * ConcreteDensity + ((Wall.Diaphragm(0).RStop(0).Position2 * Wall.Diaphragm(0).RStop(0).Bar.Ast) + (Wall.Diaphragm(0).RSbot(0).Position2 * Wall.Diaphragm(0).RSbot(0).Bar.Ast)) * ResteelSafeStress) / Area12
                 Case enuWallType.CFA_Pile_End_Bearing
-                    DeadWeight_Wall = ((Wall.Diaphragm(0).A - Wall.Beam.A) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).N * Wall.Beam.A * SteelDensity) / Area12
+                    DeadWeight_Wall = ((Wall.Diaphragm(0).Area - Wall.Beam.A) * ConcreteDensity + Wall.Diaphragm(0).RStop(0).Position2 * Wall.Beam.A * SteelDensity) / Area12
                 Case enuWallType.CombinedSheetWall
                     DeadWeight_Wall = Wall.CombinedSheet.A * SteelDensity * Wall.S / Area12
                 Case enuWallType.MyBoxSheetWall

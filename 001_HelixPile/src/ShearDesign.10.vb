@@ -152,7 +152,7 @@ Partial Module ShearDesign
                                    ByRef builder As FormulaFormatting.FractionBuilder) As Double
 
             Dim legs As Integer = CInt(concreteSection.N_stirrup_legs)
-            Dim barArea As Double = concreteSection.ShearRebar.Ast
+            Dim barArea As Double = concreteSection.ShearRebar.SteelArea
 
             If concreteSection.Type = BinaryResources.GetInt(IndexFifteen) Then legs = BinaryResources.GetInt(3)
 

@@ -119,14 +119,14 @@ Partial Friend Module ShearDesign
                 Bw = B.Height
             End If
 
-            Dim a_st As Double = B.RStop(BinaryResources.GetInt(1)).C
+            Dim a_st As Double = B.RStop(BinaryResources.GetInt(1)).CentreCoord
 
             Return Bw - a_st
 
         End Function
 
         Public Function Return_d_div_h(ByRef B As SectionModule.ConcreteSection, ByRef H As Double, ByRef section_check As String, ByRef ocify As Boolean, ByRef CoDobj As FormulaFormatting.FractionBuilder) As Double
-            Dim X As Double = B.RSbot(BinaryResources.GetInt(1)).C / H
+            Dim X As Double = B.RSbot(BinaryResources.GetInt(1)).CentreCoord / H
 
             If B.Type = BinaryResources.GetInt(IndexFifteen) Then
                 section_check += TextDecoder.Decode("                        Bottom Bar (a2/h2) = ", 63655) & Math.Round(X, BinaryResources.GetInt(2)) & TextDecoder.Decode(" ✓ ok", 61453)

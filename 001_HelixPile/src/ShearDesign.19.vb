@@ -158,7 +158,7 @@ Partial Module ShearDesign
             If Not special Then
                 Ast_or_Asw = Return_Asw(Assemblica, PhaseColumn, design, gSteel)
             ElseIf Assemblica.ShearSpacingHorizontal > BinaryResources.GetDouble(8) Or Assemblica.ShearSpacingVertical > BinaryResources.GetDouble(8) Then
-                Ast_or_Asw = Assemblica.ShearRebar.Ast * Assemblica.FlangeWidth / Assemblica.ShearSpacingVertical
+                Ast_or_Asw = Assemblica.ShearRebar.SteelArea * Assemblica.FlangeWidth / Assemblica.ShearSpacingVertical
             End If
             If Ast_or_Asw > BinaryResources.GetDouble(8) Then
                 VRDsteel = EC2_ShearCapacity_Steel(Ast_or_Asw, Assemblica.ShearSpacingHorizontal, D, Fyd, theta, gSteel, design)

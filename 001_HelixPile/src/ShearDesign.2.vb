@@ -161,7 +161,7 @@ Partial Module ShearDesign
         Function Return_D(ByRef Beam As SectionModule.ConcreteSection) As Double
 
             Dim h As Double = Beam.Height
-            Dim cover As Double = Beam.RStop(0).C
+            Dim cover As Double = Beam.RStop(0).CentreCoord
 
             Return h - cover
 

@@ -34,9 +34,9 @@ Partial Module ShearDesign
 
             cover = slab.Sections(sectionIndex).Cover
 
-            diameterX = slab.Sections(sectionIndex).BottomRebars(BinaryResources.GetInt(1)).D
+            diameterX = slab.Sections(sectionIndex).BottomRebars(BinaryResources.GetInt(1)).Diameter
 
-            diameterY = slab.Sections(sectionIndex).BottomRebars2(BinaryResources.GetInt(1)).D
+            diameterY = slab.Sections(sectionIndex).BottomRebars2(BinaryResources.GetInt(1)).Diameter
 
             If slab.MomentX(BinaryResources.GetInt(0)) > slab.MomentY(BinaryResources.GetInt(0)) Then
 

@@ -456,9 +456,9 @@ Partial Module ShearDesign
             Dim paramx As Double = UnitConversions.MaterialTable(1).Dx / UnitConversions.MaterialTable(ops.UnitSystem - 1).Dx
 
             If supp = False Then
-                AS_Max_Shear_Reinf_Spacing = Math.Min(0.5 * (obj.Height - obj.RStop(1).C) * ops.Ratio, 300 * paramx)
+                AS_Max_Shear_Reinf_Spacing = Math.Min(0.5 * (obj.Height - obj.RStop(1).CentreCoord) * ops.Ratio, 300 * paramx)
             Else
-                AS_Max_Shear_Reinf_Spacing = Math.Min(1.5 * (obj.Height - obj.RStop(1).C) * ops.Ratio, 900 * paramx)
+                AS_Max_Shear_Reinf_Spacing = Math.Min(1.5 * (obj.Height - obj.RStop(1).CentreCoord) * ops.Ratio, 900 * paramx)
             End If
 
         End Function
@@ -469,9 +469,9 @@ Partial Module ShearDesign
 
                 Case 0
                     If supp = True Then
-                        bx = obj.FlangeWidth * (obj.Height - obj.RSbot(1).C)
+                        bx = obj.FlangeWidth * (obj.Height - obj.RSbot(1).CentreCoord)
                     Else
-                        bx = obj.FlangeWidth * (obj.Height - obj.RStop(1).C)
+                        bx = obj.FlangeWidth * (obj.Height - obj.RStop(1).CentreCoord)
                     End If
 
                 Case 6
@@ -480,9 +480,9 @@ Partial Module ShearDesign
                 Case Else
 
                     If supp = True Then
-                        bx = obj.WebThickness * (obj.Height - obj.RSbot(1).C)
+                        bx = obj.WebThickness * (obj.Height - obj.RSbot(1).CentreCoord)
                     Else
-                        bx = obj.WebThickness * (obj.Height - obj.RStop(1).C)
+                        bx = obj.WebThickness * (obj.Height - obj.RStop(1).CentreCoord)
                     End If
             End Select
 
@@ -505,18 +505,18 @@ Partial Module ShearDesign
 
             Select Case obj.Type
                 Case 6
-                    bx = 0.9 * (obj.Height - obj.RStop(1).C) ^ 2
-                    dv = obj.Height - obj.RStop(1).C
+                    bx = 0.9 * (obj.Height - obj.RStop(1).CentreCoord) ^ 2
+                    dv = obj.Height - obj.RStop(1).CentreCoord
                     Ashear = AS_ReturnConcreteShearArea(obj, True, ReportLine, ops)
                 Case Else
                     Ashear = AS_ReturnConcreteShearArea(obj, supp, ReportLine, ops)
 
                     If supp = False Then
-                        bx = obj.WebThickness * (obj.Height - obj.RStop(1).C)
-                        dv = obj.Height - obj.RStop(1).C
+                        bx = obj.WebThickness * (obj.Height - obj.RStop(1).CentreCoord)
+                        dv = obj.Height - obj.RStop(1).CentreCoord
                     Else
-                        bx = obj.WebThickness * (obj.Height - obj.RSbot(1).C)
-                        dv = obj.Height - obj.RSbot(1).C
+                        bx = obj.WebThickness * (obj.Height - obj.RSbot(1).CentreCoord)
+                        dv = obj.Height - obj.RSbot(1).CentreCoord
                     End If
 
             End Select
@@ -538,16 +538,16 @@ Partial Module ShearDesign
 
             If obj.Type = 6 Then
                 If supp = False Then
-                    Ast = obj.RStop(1).R.Ast * obj.RStop(1).N
+                    Ast = obj.RStop(1).Bar.Ast * obj.RStop(1).Position2
                 Else
-                    Ast = obj.RSbot(1).R.Ast * obj.RSbot(1).N
+                    Ast = obj.RSbot(1).Bar.Ast * obj.RSbot(1).Position2
                 End If
 
             Else
                 If supp = True Then
-                    Ast = obj.RSbot(1).R.Ast * obj.RSbot(1).N
+                    Ast = obj.RSbot(1).Bar.Ast * obj.RSbot(1).Position2
                 Else
-                    Ast = obj.RStop(1).R.Ast * obj.RStop(1).N
+                    Ast = obj.RStop(1).Bar.Ast * obj.RStop(1).Position2
                 End If
 
             End If
@@ -572,20 +572,20 @@ Partial Module ShearDesign
             Dim d0 As Double, NEd_Check As Double, AEd_check As Double
 
             If obj.Type = 6 Then
-                VRdc_area = 0.9 * (obj.Height - obj.RStop(1).C) ^ 2
-                VRds_factor = 1.1 * (1.6 - (obj.Height - obj.RStop(1).C) * coef_masonry * ops.Span)
-                d0 = obj.Height - obj.RStop(1).C
+                VRdc_area = 0.9 * (obj.Height - obj.RStop(1).CentreCoord) ^ 2
+                VRds_factor = 1.1 * (1.6 - (obj.Height - obj.RStop(1).CentreCoord) * coef_masonry * ops.Span)
+                d0 = obj.Height - obj.RStop(1).CentreCoord
                 AS_ReturnConcreteShearArea(obj, True, ReportLine, ops)
             Else
                 AS_ReturnConcreteShearArea(obj, supp, ReportLine, ops)
                 If supp = False Then
-                    VRdc_area = obj.WebThickness * (obj.Height - obj.RStop(1).C)
-                    VRds_factor = 1.1 * (1.6 - (obj.Height - obj.RStop(1).C) * coef_masonry * ops.Span)
-                    d0 = obj.Height - obj.RStop(1).C
+                    VRdc_area = obj.WebThickness * (obj.Height - obj.RStop(1).CentreCoord)
+                    VRds_factor = 1.1 * (1.6 - (obj.Height - obj.RStop(1).CentreCoord) * coef_masonry * ops.Span)
+                    d0 = obj.Height - obj.RStop(1).CentreCoord
                 Else
-                    VRdc_area = obj.WebThickness * (obj.Height - obj.RSbot(1).C)
-                    VRds_factor = 1.1 * (1.6 - (obj.Height - obj.RSbot(1).C) * coef_masonry * ops.Span)
-                    d0 = obj.Height - obj.RSbot(1).C
+                    VRdc_area = obj.WebThickness * (obj.Height - obj.RSbot(1).CentreCoord)
+                    VRds_factor = 1.1 * (1.6 - (obj.Height - obj.RSbot(1).CentreCoord) * coef_masonry * ops.Span)
+                    d0 = obj.Height - obj.RSbot(1).CentreCoord
                 End If
             End If
 
@@ -638,12 +638,12 @@ Partial Module ShearDesign
 
             If obj.Type <> 6 Then
                 If supp = True Then
-                    Ast = obj.RSbot(1).R.Ast * obj.RSbot(1).N
+                    Ast = obj.RSbot(1).Bar.Ast * obj.RSbot(1).Position2
                 Else
-                    Ast = obj.RStop(1).R.Ast * obj.RStop(1).N
+                    Ast = obj.RStop(1).Bar.Ast * obj.RStop(1).Position2
                 End If
             Else
-                Ast = obj.RSbot(1).R.Ast * obj.RSbot(1).N
+                Ast = obj.RSbot(1).Bar.Ast * obj.RSbot(1).Position2
             End If
 
             AS_BeamConcreteShearStrength = VRds_factor * k1 * k3 * obj.WebThickness * d0 * fcv * ops.Ratio * (Ast / VRdc_area) ^ (1 / 3)

@@ -11,11 +11,11 @@ Partial Module ShearDesign
             End If
 
             If Below = False Then
-                AS_ReturnConcreteShearArea = W.WebThickness * (W.Height - W.RStop(BinaryResources.GetInt(1)).C)
+                AS_ReturnConcreteShearArea = W.WebThickness * (W.Height - W.RStop(BinaryResources.GetInt(1)).CentreCoord)
 
                 Report.Add_ThreeParameterMerge("Shear Area (Concrete Area fully cracked)", "As=", TextDecoder.Decode("", 61877), "", "", "", TextDecoder.Decode("", 59347), TextDecoder.Decode("", 60484), "", "", TextDecoder.Decode("", 58205), TextDecoder.Decode("", 62414), "", "", TextDecoder.Decode("", 63494), Math.Round(AS_ReturnConcreteShearArea, Worksheet.Precision), Worksheet.Texture)
             Else
-                AS_ReturnConcreteShearArea = W.Height * (W.WebThickness - BinaryResources.GetDouble(DepthDivisor) * W.RStop(BinaryResources.GetInt(1)).C)
+                AS_ReturnConcreteShearArea = W.Height * (W.WebThickness - BinaryResources.GetDouble(DepthDivisor) * W.RStop(BinaryResources.GetInt(1)).CentreCoord)
                 Report.Add_ThreeParameterMerge("Shear Area (Concrete Area fully cracked)", "As=", TextDecoder.Decode("", 60484), "", "", "", TextDecoder.Decode("", 59347), TextDecoder.Decode("", 61877), "", "", TextDecoder.Decode("", 58205), TextDecoder.Decode("", 62414), "", "", TextDecoder.Decode("", 63494), Math.Round(AS_ReturnConcreteShearArea, Worksheet.Precision), Worksheet.Texture)
             End If
         End Function
@@ -47,9 +47,9 @@ Partial Module ShearDesign
 
             Dim dvheight As Double
             If Below = False Then
-                dvheight = W.Height - W.RStop(1).C
+                dvheight = W.Height - W.RStop(1).CentreCoord
             Else
-                dvheight = W.Height - W.RSbot(1).C
+                dvheight = W.Height - W.RSbot(1).CentreCoord
             End If
             Dim Ac_shear As Double
             Ac_shear = AS_ReturnConcreteShearArea(W, Below, Report, Worksheet)
@@ -99,9 +99,9 @@ Partial Module ShearDesign
             Asw = Return_Asw(W, Caption, Worksheet, Report)
             Dim dvheight As Double
             If Below = False Then
-                dvheight = W.Height - W.RStop(1).C
+                dvheight = W.Height - W.RStop(1).CentreCoord
             Else
-                dvheight = W.Height - W.RSbot(1).C
+                dvheight = W.Height - W.RSbot(1).CentreCoord
             End If
             Dim Ac_shear As Double
             Ac_shear = AS_ReturnConcreteShearArea(W, Below, Report, Worksheet)
@@ -204,9 +204,9 @@ Partial Module ShearDesign
             Dim HBar As Double = Wp.Height
 
             If Below Then
-                D = Wp.Height - Wp.RStop(1).C
+                D = Wp.Height - Wp.RStop(1).CentreCoord
             Else
-                D = Wp.Height - Wp.RSbot(1).C
+                D = Wp.Height - Wp.RSbot(1).CentreCoord
             End If
             Dim Temp_Shear_AC As Double
             Dim TempBw As Double = Wp.WebThickness

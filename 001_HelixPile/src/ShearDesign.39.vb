@@ -97,13 +97,13 @@ Partial Friend Module ShearDesign
 
                 Case Else
                     If CreateVariable_As_Aw = False Then
-                        ACI_ReturnConcreteShearArea = SM.WebThickness * (SM.Height - SM.RStop(BinaryResources.GetInt(1)).C)
+                        ACI_ReturnConcreteShearArea = SM.WebThickness * (SM.Height - SM.RStop(BinaryResources.GetInt(1)).CentreCoord)
 
                         Formula.Add_ThreeParameterMerge("0.85*", "<strong>A<sub>w</sub></strong>",
                                                "", "", "", "", "= h * t<sub>w</sub> ", "", "", "",
                                                "", "", "", "", "          = ", Math.Round(ACI_ReturnConcreteShearArea, MySettings.Precision), MySettings.Texture)
                     Else
-                        ACI_ReturnConcreteShearArea = SM.Height * (SM.WebThickness - BinaryResources.GetDouble(DepthDivisor) * SM.RStop(BinaryResources.GetInt(1)).C)
+                        ACI_ReturnConcreteShearArea = SM.Height * (SM.WebThickness - BinaryResources.GetDouble(DepthDivisor) * SM.RStop(BinaryResources.GetInt(1)).CentreCoord)
 
                         Formula.Add_ThreeParameterMerge("0.85*", "<strong>A<sub>w</sub></strong>",
                                                "  ", "", "", "", "= t<sub>w</sub> * h ", "", "", "",
@@ -139,7 +139,7 @@ Partial Friend Module ShearDesign
 
                     If CreateVariable_As_Aw = True Then
                         If CheckMinorAxis = False Then
-                            ACI_ReturnConcreteShearArea = SM.WebThickness * (SM.Height - SM.RStop(BinaryResources.GetInt(1)).C)
+                            ACI_ReturnConcreteShearArea = SM.WebThickness * (SM.Height - SM.RStop(BinaryResources.GetInt(1)).CentreCoord)
 
                             Formula.Add_ThreeParameterMerge("0.85*", "<strong>A<sub>w0</sub></strong>",
                                                "", "", "", "", "= t<sub>w</sub> (h-2t<sub>f</sub>)<sub>0</sub> ", "", "", "",
@@ -148,7 +148,7 @@ Partial Friend Module ShearDesign
 
                         Else
 
-                            ACI_ReturnConcreteShearArea = SM.WebThickness * (SM.Height - SM.RSbot(BinaryResources.GetInt(1)).C)
+                            ACI_ReturnConcreteShearArea = SM.WebThickness * (SM.Height - SM.RSbot(BinaryResources.GetInt(1)).CentreCoord)
 
                             Formula.Add_ThreeParameterMerge("0.85*", "<strong>A<sub>w90</sub></strong>",
                                                "  ", "", "", "", "= t<sub>w</sub> * (h-2t<sub>f</sub>)<sub> z </sub>", "", "", "",
@@ -158,14 +158,14 @@ Partial Friend Module ShearDesign
 
                     Else
                         If CheckMinorAxis = False Then
-                            ACI_ReturnConcreteShearArea = SM.Height * (SM.WebThickness - BinaryResources.GetDouble(DepthDivisor) * SM.RStop(BinaryResources.GetInt(1)).C)
+                            ACI_ReturnConcreteShearArea = SM.Height * (SM.WebThickness - BinaryResources.GetDouble(DepthDivisor) * SM.RStop(BinaryResources.GetInt(1)).CentreCoord)
 
                             Formula.Add_ThreeParameterMerge("0.85*", "<strong>Aw<sub>0</sub></strong>",
                                                "", "", "", "", "= (h-2t<sub>f</sub>)<sub>y</sub> * t<sub>w</sub>", "", "", "",
                                                "", "", "", "", "          = ",
                                                Math.Round(ACI_ReturnConcreteShearArea, MySettings.Precision), MySettings.Texture)
                         Else
-                            ACI_ReturnConcreteShearArea = SM.Height * (SM.WebThickness - BinaryResources.GetDouble(DepthDivisor) * SM.RSbot(BinaryResources.GetInt(1)).C)
+                            ACI_ReturnConcreteShearArea = SM.Height * (SM.WebThickness - BinaryResources.GetDouble(DepthDivisor) * SM.RSbot(BinaryResources.GetInt(1)).CentreCoord)
 
                             Formula.Add_ThreeParameterMerge("0.85*", "<strong>Aw<sub>90</sub></strong>",
                                                "", "", "", "", "= (h-2t<sub>f</sub>)<sub>z</sub> * t<sub>w</sub>", "", "", "",

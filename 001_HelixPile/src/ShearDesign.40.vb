@@ -45,8 +45,8 @@ Partial Friend Module ShearDesign
             points.Add_SimpleText("Maximum spacing of hoops")
             Dim p2 As Double = ReinfMat.Diameter * BinaryResources.GetDouble(307)
             points.Add_TwoParameterMultiply("s_2", TextDecoder.Decode("", 62272), "db.zAb", "", ReinfMat.Name & TextDecoder.Decode("", 59875), "", Math.Round(p2, IOS.Alignment), IOS.Finish)
-            Dim p3 As Double = sec.RStop(BinaryResources.GetInt(1)).R.Diameter * BinaryResources.GetDouble(487)
-            points.Add_TwoParameterMultiply("s_3", TextDecoder.Decode("", 62886), "dvb.zAb", "", sec.RStop(BinaryResources.GetInt(1)).R.Name & TextDecoder.Decode("", 59875), "", Math.Round(p3, IOS.Alignment), IOS.Finish)
+            Dim p3 As Double = sec.RStop(BinaryResources.GetInt(1)).Bar.Diameter * BinaryResources.GetDouble(487)
+            points.Add_TwoParameterMultiply("s_3", TextDecoder.Decode("", 62886), "dvb.zAb", "", sec.RStop(BinaryResources.GetInt(1)).Bar.Name & TextDecoder.Decode("", 59875), "", Math.Round(p3, IOS.Alignment), IOS.Finish)
             Dim p4 As Double
             Select Case sec.Type
                 Case 0
@@ -122,39 +122,39 @@ Partial Friend Module ShearDesign
                 Dim dtension As Double
                 Select Case sec.Type
                     Case 0
-                        Dim HH = sec.Height - sec.RSbot(BinaryResources.GetInt(1)).C
-                        If TopTension Then HH = sec.Height - sec.RStop(BinaryResources.GetInt(1)).C
+                        Dim HH = sec.Height - sec.RSbot(BinaryResources.GetInt(1)).CentreCoord
+                        If TopTension Then HH = sec.Height - sec.RStop(BinaryResources.GetInt(1)).CentreCoord
                         Atension = HH * sec.FlangeWidth
                     Case 3
-                        Dim HH = sec.Height - sec.RSbot(BinaryResources.GetInt(1)).C
+                        Dim HH = sec.Height - sec.RSbot(BinaryResources.GetInt(1)).CentreCoord
                         dtension = sec.WebThickness
                         If TopTension Then
                             dtension = Math.Min(sec.FlangeWidth, BinaryResources.GetDouble(DepthDivisor) * sec.WebThickness)
-                            HH = sec.Height - sec.RStop(BinaryResources.GetInt(1)).C
+                            HH = sec.Height - sec.RStop(BinaryResources.GetInt(1)).CentreCoord
                         End If
                         Atension = HH * dtension
                     Case 6
-                        Dim HH = sec.Height - sec.RSbot(BinaryResources.GetInt(1)).C
+                        Dim HH = sec.Height - sec.RSbot(BinaryResources.GetInt(1)).CentreCoord
                         dtension = Math.Min(sec.FlangeWidth, BinaryResources.GetDouble(DepthDivisor) * sec.WebThickness)
                         If TopTension Then
                             dtension = sec.WebThickness
-                            HH = sec.Height - sec.RStop(BinaryResources.GetInt(1)).C
+                            HH = sec.Height - sec.RStop(BinaryResources.GetInt(1)).CentreCoord
                         End If
                         Atension = HH * dtension
                     Case 1
-                        Dim HH = sec.Height - sec.RSbot(BinaryResources.GetInt(1)).C
+                        Dim HH = sec.Height - sec.RSbot(BinaryResources.GetInt(1)).CentreCoord
                         dtension = sec.WebThickness
                         If TopTension Then
                             dtension = Math.Min(sec.FlangeWidth, BinaryResources.GetDouble(DepthDivisor) * sec.WebThickness)
-                            HH = sec.Height - sec.RStop(BinaryResources.GetInt(1)).C
+                            HH = sec.Height - sec.RStop(BinaryResources.GetInt(1)).CentreCoord
                         End If
                         Atension = HH * dtension
                     Case 2
-                        Dim HH = sec.Height - sec.RSbot(BinaryResources.GetInt(1)).C
+                        Dim HH = sec.Height - sec.RSbot(BinaryResources.GetInt(1)).CentreCoord
                         dtension = Math.Min(sec.FlangeWidth, BinaryResources.GetDouble(DepthDivisor) * sec.WebThickness)
                         If TopTension Then
                             dtension = sec.WebThickness
-                            HH = sec.Height - sec.RStop(BinaryResources.GetInt(1)).C
+                            HH = sec.Height - sec.RStop(BinaryResources.GetInt(1)).CentreCoord
                         End If
                         Atension = HH * dtension
                 End Select

@@ -105,7 +105,7 @@ Partial Module ShearDesign
         Public Function ACI_RECT_TensileArea(ByVal Col As SectionModule.ConcreteSection, ByRef FC As Double, ByRef unit As ProjectInfoHelper.ProjectInfo2, ByRef fyB As ConcreteCodeDefaults.ConcreteCode, ByRef A As FormulaFormatting.FractionBuilder, ByRef Rstrength As Double, ByRef Rbr() As MaterialRoutines.Material) As Double
             Dim D = Return_D(Col)
             Dim Rebar_E As Double = Rbr(Col.RebarMatIndex).ElasticModulus
-            Return ACI_RECT_TensileArea(Col.WebThickness, D, Col.RStop(BinaryResources.GetInt(1)).C, Col.ConcreteStrength, Col.SteelYieldStrength, FC, fyB, unit, A, Rstrength, Rebar_E)
+            Return ACI_RECT_TensileArea(Col.WebThickness, D, Col.RStop(BinaryResources.GetInt(1)).CentreCoord, Col.ConcreteStrength, Col.SteelYieldStrength, FC, fyB, unit, A, Rstrength, Rebar_E)
         End Function
         Public Function ACI_RECT_TensileArea(ByVal Beam As SlabReinforcement.Slab, ByRef FC As Double, ByRef unit As ProjectInfoHelper.ProjectInfo2, ByRef fyB As ConcreteCodeDefaults.ConcreteCode, ByRef A As FormulaFormatting.FractionBuilder, ByRef Rstrength As Double, ByRef Rbr() As MaterialRoutines.Material) As Double
             Dim D = Beam.Height - Beam.Cover

@@ -334,15 +334,15 @@ Partial Module ShearDesign
 
             If CBool(CrngL) Then
 
-                dc_t = Section.RStop(BinaryResources.GetInt(1)).C
-                dc_c = Section.Height - Section.RStop(BinaryResources.GetInt(1)).C
-                plate_b = Section.FlangeWidth / Section.RStop(BinaryResources.GetInt(1)).N
+                dc_t = Section.RStop(BinaryResources.GetInt(1)).CentreCoord
+                dc_c = Section.Height - Section.RStop(BinaryResources.GetInt(1)).CentreCoord
+                plate_b = Section.FlangeWidth / Section.RStop(BinaryResources.GetInt(1)).Position2
 
             Else
 
-                dc_c = Section.Height - Section.RSbot(BinaryResources.GetInt(1)).C
-                plate_b = Section.FlangeWidth / Section.RSbot(BinaryResources.GetInt(1)).N
-                dc_t = Section.RSbot(BinaryResources.GetInt(1)).C
+                dc_c = Section.Height - Section.RSbot(BinaryResources.GetInt(1)).CentreCoord
+                plate_b = Section.FlangeWidth / Section.RSbot(BinaryResources.GetInt(1)).Position2
+                dc_t = Section.RSbot(BinaryResources.GetInt(1)).CentreCoord
 
             End If
 

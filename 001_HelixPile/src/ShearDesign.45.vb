@@ -26,7 +26,7 @@ Partial Module ShearDesign
             Dim SectionTemp As New ConcreteSection(BinaryResources.GetInt(1))
             Section.Copy(SectionTemp)
 
-            Dim av As Double = Section.ShearRebar.Ast * BinaryResources.GetDouble(DepthDivisor)
+            Dim av As Double = Section.ShearRebar.SteelArea * BinaryResources.GetDouble(DepthDivisor)
 
             Dim Ag As Double = SectionTemp.Area
 
@@ -59,7 +59,7 @@ Partial Module ShearDesign
                                           Round(PhiVc, BinaryResources.GetInt(2)), "")
 
             Dim EffDepth As Double
-            EffDepth = SectionTemp.Height - BinaryResources.GetDouble(DepthDivisor) * SectionTemp.RStop(BinaryResources.GetInt(1)).C
+            EffDepth = SectionTemp.Height - BinaryResources.GetDouble(DepthDivisor) * SectionTemp.RStop(BinaryResources.GetInt(1)).CentreCoord
             ColShearForce.Add_TwoParameterSubtract(TextDecoder.Decode("", 60791), TextDecoder.Decode("", 62888),
                                                    TextDecoder.Decode("", 61065), "", TextDecoder.Decode("", 60615), "",
                                                    Round(EffDepth, BinaryResources.GetInt(2)), TextDecoder.Decode("", 61799))
@@ -130,7 +130,7 @@ Partial Module ShearDesign
                                                                Round(SpacingLimit, BinaryResources.GetInt(2)), TextDecoder.Decode("", 61698))
 
                         If SeisMode Then
-                            EffDepth = SectionTemp.Height - BinaryResources.GetDouble(DepthDivisor) * SectionTemp.RStop(BinaryResources.GetInt(1)).C
+                            EffDepth = SectionTemp.Height - BinaryResources.GetDouble(DepthDivisor) * SectionTemp.RStop(BinaryResources.GetInt(1)).CentreCoord
                             Dim SpiralDCencore As Double = EffDepth - Sqrt(av / BinaryResources.GetDouble(DepthDivisor)) * BinaryResources.GetDouble(IndexFifteen) / BinaryResources.GetDouble(10)
                             Dim Ap As Double = av * BinaryResources.GetDouble(IndexSeventeen)
                             Dim s As Double = SpiralVolumetricRatio(SpiralDCencore, EffDepth, Ap, bSeis)
@@ -170,7 +170,7 @@ Partial Module ShearDesign
                                                            Round(SpacingLimit, BinaryResources.GetInt(2)), TextDecoder.Decode("", 61698))
 
                     If SeisMode Then
-                        EffDepth = SectionTemp.Height - BinaryResources.GetDouble(DepthDivisor) * SectionTemp.RStop(BinaryResources.GetInt(1)).C
+                        EffDepth = SectionTemp.Height - BinaryResources.GetDouble(DepthDivisor) * SectionTemp.RStop(BinaryResources.GetInt(1)).CentreCoord
                         Dim SpiralDCencore As Double = EffDepth - Sqrt(av / BinaryResources.GetDouble(DepthDivisor)) * BinaryResources.GetDouble(IndexFifteen) / BinaryResources.GetDouble(10)
                         Dim Ap As Double = av * BinaryResources.GetDouble(IndexSeventeen)
                         Dim s As Double = SpiralVolumetricRatio(SpiralDCencore, EffDepth, Ap, bSeis)

@@ -22,11 +22,11 @@ Partial Module ShearDesign
             ShearDwg.Copy(b)
             Ac = b.Area
             If bottomDirection = False Then
-                d_Shear = b.Height - b.RStop(BinaryResources.GetInt(1)).C
-                lo = BinaryResources.GetDouble(487) * b.RStop(BinaryResources.GetInt(1)).R.D
+                d_Shear = b.Height - b.RStop(BinaryResources.GetInt(1)).CentreCoord
+                lo = BinaryResources.GetDouble(487) * b.RStop(BinaryResources.GetInt(1)).Bar.D
             Else
-                d_Shear = b.Height - b.RSbot(BinaryResources.GetInt(1)).C
-                lo = BinaryResources.GetDouble(487) * b.RSbot(BinaryResources.GetInt(1)).R.D
+                d_Shear = b.Height - b.RSbot(BinaryResources.GetInt(1)).CentreCoord
+                lo = BinaryResources.GetDouble(487) * b.RSbot(BinaryResources.GetInt(1)).Bar.D
             End If
             ShearDwg.Return_ACI_pw(d_Shear)
             Av = b.ShearSpacingHorizontal
@@ -171,7 +171,7 @@ Partial Module ShearDesign
                             EQLoadDesign.Add_SimpleText(TextDecoder.Decode("", 60701))
                             EQLoadDesign.Add_SimpleText(TextDecoder.Decode("", 62749))
                             SpacingExceeded = True
-                        ElseIf b.ShearRebar.D > b.Height / BinaryResources.GetDouble(93) Then
+                        ElseIf b.ShearRebar.Diameter > b.Height / BinaryResources.GetDouble(93) Then
                             Failures = CBool(BinaryResources.GetInt(1))
                             Message = CBool(BinaryResources.GetInt(1))
                             Vc_kN = Ve + Vc

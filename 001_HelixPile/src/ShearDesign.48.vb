@@ -26,7 +26,7 @@ Partial Module ShearDesign
             Du = beam.ShearSpacingVertical
             InitialBeam = New SectionModule.ConcreteSection(BinaryResources.GetInt(1))
             beam.Copy(InitialBeam)
-            Ast = beam.ShearRebar.Ast * BinaryResources.GetDouble(DepthDivisor)
+            Ast = beam.ShearRebar.SteelArea * BinaryResources.GetDouble(DepthDivisor)
             Fy_tens_comp = InitialBeam.Area
             If intUnit <> BinaryResources.GetInt(3) Then
                 unit_con = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(intUnit - BinaryResources.GetInt(0)), UnitConversions.MaterialTable(BinaryResources.GetInt(0)))
@@ -48,7 +48,7 @@ Partial Module ShearDesign
             CalcSteps.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 57462), CStr(Math.Round(dc_, BinaryResources.GetInt(2))), "")
 
             Fy_tens_comp = Math.Min(Fy_tens_comp, BinaryResources.GetDouble(10) * InitialBeam.Height ^ BinaryResources.GetDouble(DepthDivisor) / BinaryResources.GetDouble(IndexFifteen))
-            d = InitialBeam.Height - BinaryResources.GetDouble(DepthDivisor) * InitialBeam.RStop(BinaryResources.GetInt(1)).C
+            d = InitialBeam.Height - BinaryResources.GetDouble(DepthDivisor) * InitialBeam.RStop(BinaryResources.GetInt(1)).CentreCoord
             CalcSteps.Add_TwoParameterSubtract(TextDecoder.Decode("", 63539), TextDecoder.Decode("", 57462), TextDecoder.Decode("", 58990), "", TextDecoder.Decode("", 59130), "", CStr(Math.Round(d, BinaryResources.GetInt(2))), TextDecoder.Decode("", 61531))
 
             d = Math.Max(d, BinaryResources.GetDouble(155) * InitialBeam.Height)
@@ -125,13 +125,13 @@ Partial Module ShearDesign
                         Fst = Math.Min(BinaryResources.GetDouble(234) * d, BinaryResources.GetDouble(195))
                         CalcSteps.Add_TwoParameterMinComma(TextDecoder.Decode("", 60574), TextDecoder.Decode("", 59829),
                                                 TextDecoder.Decode("", 61043), "", TextDecoder.Decode("", 62868), "", CStr(Math.Round(Fst, BinaryResources.GetInt(2))), TextDecoder.Decode("", 58812))
-                        OtherRebar = BinaryResources.GetDouble(487) * InitialBeam.RStop(BinaryResources.GetInt(1)).R.D
+                        OtherRebar = BinaryResources.GetDouble(487) * InitialBeam.RStop(BinaryResources.GetInt(1)).Bar.D
                         Fst = Math.Min(Fst, OtherRebar)
                         CalcSteps.Add_TwoParameterMinComma(TextDecoder.Decode("", 60574), TextDecoder.Decode("", 59829),
                                                 TextDecoder.Decode("", 59058), TextDecoder.Decode("", 59829), TextDecoder.Decode("", 63611), "", CStr(Math.Round(Fst, BinaryResources.GetInt(2))), TextDecoder.Decode("", 58812))
                     End If
                     If b_Vus Then
-                        d = InitialBeam.Height - BinaryResources.GetDouble(DepthDivisor) * InitialBeam.RStop(BinaryResources.GetInt(1)).C
+                        d = InitialBeam.Height - BinaryResources.GetDouble(DepthDivisor) * InitialBeam.RStop(BinaryResources.GetInt(1)).CentreCoord
                         d_tmp = d - Math.Sqrt(Ast / BinaryResources.GetDouble(DepthDivisor)) * BinaryResources.GetDouble(IndexFifteen) / BinaryResources.GetDouble(10)
                         LoadValue = Ast * BinaryResources.GetDouble(IndexSeventeen)
                         YoungB = SpiralVolumetricRatio(d_tmp, d, LoadValue, Du)

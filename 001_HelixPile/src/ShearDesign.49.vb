@@ -125,9 +125,9 @@ Partial Friend Module ShearDesign
             BeamData.Copy(BeamDataTemp)
             TotalTensileSteelArea_mm2 = BeamDataTemp.Area
             If IsColumnStrip Then
-                D_CLEAR = BeamDataTemp.Height - BeamDataTemp.RSbot(BinaryResources.GetInt(1)).C
+                D_CLEAR = BeamDataTemp.Height - BeamDataTemp.RSbot(BinaryResources.GetInt(1)).CentreCoord
             Else
-                D_CLEAR = BeamDataTemp.Height - BeamDataTemp.RStop(BinaryResources.GetInt(1)).C
+                D_CLEAR = BeamDataTemp.Height - BeamDataTemp.RStop(BinaryResources.GetInt(1)).CentreCoord
             End If
 
             BeamData.Return_ACI_pw(D_CLEAR)

@@ -25,7 +25,7 @@ Partial Friend Module ShearDesign
             Dim concUcopy As ConcreteSection = New ConcreteSection(BinaryResources.GetInt(1))
             concU.Copy(concUcopy)
 
-            Dim Avmin As Double = concU.ShearRebar.Ast * BinaryResources.GetDouble(DepthDivisor)
+            Dim Avmin As Double = concU.ShearRebar.SteelArea * BinaryResources.GetDouble(DepthDivisor)
             Dim Diameter As Double
 
             Diameter = concUcopy.Area
@@ -52,7 +52,7 @@ Partial Friend Module ShearDesign
             UnitData.Add_TwoParameterMultiply(TextDecoder.Decode("", 62432), TextDecoder.Decode("", 57887), TextDecoder.Decode("", 57974), "", concU.ShearRebar.Name, "", CStr(Math.Round(Avmin, BinaryResources.GetInt(IndexFifteen))), TextDecoder.Decode("", 62146))
             UnitData.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, TextDecoder.Decode("", 59991), CStr(Math.Round(Db, BinaryResources.GetInt(2))), "")
 
-            H_coreD = concUcopy.Height - BinaryResources.GetDouble(DepthDivisor) * concUcopy.RStop(BinaryResources.GetInt(1)).C
+            H_coreD = concUcopy.Height - BinaryResources.GetDouble(DepthDivisor) * concUcopy.RStop(BinaryResources.GetInt(1)).CentreCoord
             UnitData.Add_TwoParameterSubtract("h_c", TextDecoder.Decode("", 59991), TextDecoder.Decode("", 61541), "", TextDecoder.Decode("", 62730), "", CStr(Math.Round(H_coreD, BinaryResources.GetInt(2))), TextDecoder.Decode("", 61319))
             H_coreD = Math.Max(H_coreD, BinaryResources.GetDouble(155) * concUcopy.Height)
             UnitData.Add_TwoParameterMaxComma("h_c", TextDecoder.Decode("", 59991), TextDecoder.Decode("", 63575), "", TextDecoder.Decode("", 58306), "", CStr(Math.Round(H_coreD, BinaryResources.GetInt(2))), TextDecoder.Decode("", 59570))
@@ -92,7 +92,7 @@ Partial Friend Module ShearDesign
                         maxSpacing = Math.Min(H_coreD / BinaryResources.GetDouble(DepthDivisor), BinaryResources.GetDouble(306))
                         UnitData.Add_TwoParameterMinComma(TextDecoder.Decode("", 63389), TextDecoder.Decode("", 58185), TextDecoder.Decode("", 60917), "", TextDecoder.Decode("", 58196), "", CStr(Math.Round(maxSpacing, BinaryResources.GetInt(2))), TextDecoder.Decode("", 59107))
                         If IsOverstress Then
-                            H_coreD = concUcopy.Height - BinaryResources.GetDouble(DepthDivisor) * concUcopy.RStop(BinaryResources.GetInt(1)).C
+                            H_coreD = concUcopy.Height - BinaryResources.GetDouble(DepthDivisor) * concUcopy.RStop(BinaryResources.GetInt(1)).CentreCoord
                             spiralSpacing = H_coreD - Math.Sqrt(Avmin / BinaryResources.GetDouble(DepthDivisor)) * BinaryResources.GetDouble(IndexFifteen) / BinaryResources.GetDouble(10)
                             rhoS = SpiralVolumetricRatio(spiralSpacing, H_coreD, Avmin * BinaryResources.GetDouble(IndexSeventeen), Sv)
                             If Section.Index = BinaryResources.GetInt(73) Then
@@ -123,7 +123,7 @@ Partial Friend Module ShearDesign
                         maxSpacing = Math.Min(H_coreD / BinaryResources.GetDouble(IndexFifteen), BinaryResources.GetDouble(95))
                         UnitData.Add_TwoParameterMinComma(TextDecoder.Decode("", 63389), TextDecoder.Decode("", 58185), TextDecoder.Decode("", 59732), "", TextDecoder.Decode("", 61910), "", CStr(Math.Round(maxSpacing, BinaryResources.GetInt(2))), TextDecoder.Decode("", 59107))
                         If IsOverstress Then
-                            H_coreD = concUcopy.Height - BinaryResources.GetDouble(DepthDivisor) * concUcopy.RStop(BinaryResources.GetInt(1)).C
+                            H_coreD = concUcopy.Height - BinaryResources.GetDouble(DepthDivisor) * concUcopy.RStop(BinaryResources.GetInt(1)).CentreCoord
                             spiralSpacing = H_coreD - Math.Sqrt(Avmin / BinaryResources.GetDouble(DepthDivisor)) * BinaryResources.GetDouble(IndexFifteen) / BinaryResources.GetDouble(10)
                             rhoS = SpiralVolumetricRatio(spiralSpacing, H_coreD, Avmin * BinaryResources.GetDouble(IndexSeventeen), Sv)
                             If Section.Index = BinaryResources.GetInt(73) Then

@@ -20,7 +20,7 @@ Partial Module ShearDesign
             NewRebar = New SectionModule.ConcreteSection(BinaryResources.GetInt(1)) 'Create new structure similar rebar stucture
             Rebar.Copy(NewRebar) 'copy rebar
 
-            Av = Rebar.ShearRebar.Ast * BinaryResources.GetDouble(DepthDivisor)
+            Av = Rebar.ShearRebar.SteelArea * BinaryResources.GetDouble(DepthDivisor)
             If Unit >= BinaryResources.GetInt(3) Then
                 Unit_Convertor = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(Unit - BinaryResources.GetInt(0)), UnitConversions.MaterialTable(BinaryResources.GetInt(1)))
                 NewRebar.ModifyUnits(Unit_Convertor, BinaryResources.GetInt(1) <> 0)
@@ -43,7 +43,7 @@ Partial Module ShearDesign
             VU_Concrete = Phi_Vc * Vc
             Report.Add_TwoParameterMultiply(GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 59846), TextDecoder.Decode("", 60378), CStr(Math.Round(Phi_Vc, BinaryResources.GetInt(2))), "", CStr(Math.Round(Vc, BinaryResources.GetInt(2))), "", CStr(Math.Round(VU_Concrete, BinaryResources.GetInt(2))), TextDecoder.Decode("", 57609))
 
-            c2 = NewRebar.Height - BinaryResources.GetDouble(DepthDivisor) * NewRebar.RStop(BinaryResources.GetInt(1)).C ' Shear force section distance
+            c2 = NewRebar.Height - BinaryResources.GetDouble(DepthDivisor) * NewRebar.RStop(BinaryResources.GetInt(1)).CentreCoord ' Shear force section distance
             Report.Add_TwoParameterSubtract(TextDecoder.Decode("", 60920), TextDecoder.Decode("", 60411), TextDecoder.Decode("", 59111), "", TextDecoder.Decode("", 62438), "", CStr(Math.Round(c2, BinaryResources.GetInt(2))), TextDecoder.Decode("", 62172))
             c2 = Max(c2, BinaryResources.GetDouble(155) * NewRebar.Height)
             Report.Add_TwoParameterMaxComma(TextDecoder.Decode("", 60920), TextDecoder.Decode("", 60411), TextDecoder.Decode("", 58445), "", TextDecoder.Decode("", 62210), "", CStr(Math.Round(c2, BinaryResources.GetInt(2))), TextDecoder.Decode("", 61445))

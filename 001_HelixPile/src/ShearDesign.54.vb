@@ -48,7 +48,7 @@ Partial Module ShearDesign
             MySection.Copy(tmpSection)
             ProjectInfoHelper.ResetProjectInfo(AnalysisPreparationsOutputs, BinaryResources.GetInt(0))
 
-            SecArea = MySection.ShearRebar.Ast * BinaryResources.GetDouble(DepthDivisor)
+            SecArea = MySection.ShearRebar.SteelArea * BinaryResources.GetDouble(DepthDivisor)
 
             If DesignCode >= BinaryResources.GetInt(3) Then
                 CurrentUnits = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(DesignCode - BinaryResources.GetInt(0)), UnitConversions.MaterialTable(BinaryResources.GetInt(1)))
@@ -69,7 +69,7 @@ Partial Module ShearDesign
             ReportGenerator.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo, " = ", System.Math.Round(phi_v, BinaryResources.GetInt(2)), "")
             ReportGenerator.Add_SimpleEqual(TextDecoder.Decode("", 58516), " = ", System.Math.Round(fyv, BinaryResources.GetInt(2)), " MPa")
 
-            Vs = tmpSection.Height - BinaryResources.GetDouble(DepthDivisor) * tmpSection.RStop(BinaryResources.GetInt(1)).C
+            Vs = tmpSection.Height - BinaryResources.GetDouble(DepthDivisor) * tmpSection.RStop(BinaryResources.GetInt(1)).CentreCoord
 
             ReportGenerator.Add_TwoParameterSubtract("Dv", " = ", "h ", "", "0.9h , ", "", System.Math.Round(Vs, BinaryResources.GetInt(2)), TextDecoder.Decode("", 59359))
             Vs = Math.Max(Vs, BinaryResources.GetDouble(155) * tmpSection.Height)

@@ -30,7 +30,7 @@ Partial Module ShearDesign
             Else
                 concreteStrength = AS3600_2018_BeamConcreteShearStrength(concreteSection, shear, moment, report, BinaryResources.GetInt(0) <> 0, project, BinaryResources.GetInt(1) <> 0, axialForce, steelModulus, steelArea, strutAngle, maxFactor)
             End If
-            Dim effectiveDepth As Double = concreteSection.Height - concreteSection.RStop(BinaryResources.GetInt(1)).C
+            Dim effectiveDepth As Double = concreteSection.Height - concreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord
             Dim shearArea As Double = AS_ReturnConcreteShearArea(concreteSection, BinaryResources.GetInt(1) <> 0, report, project)
             Dim designConcreteShear As Double = AS_Return_PHI_Vc(code.AllowShear, concreteStrength, report, project)
             Dim capacity As Double = AS_Return_Shear_Reinforcement_Resistance(concreteSection, steelArea, effectiveDepth, code.AllowShear, report, project) + designConcreteShear
@@ -77,9 +77,9 @@ Partial Module ShearDesign
             Dim minDepth = concreteSection.Height / BinaryResources.GetDouble(DepthDivisor)
             Dim effectiveDepth As Double
             If TopFibreCheck = 0 Then
-                effectiveDepth = concreteSection.Height - concreteSection.RStop(BinaryResources.GetInt(1)).C
+                effectiveDepth = concreteSection.Height - concreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord
             Else
-                effectiveDepth = concreteSection.Height - concreteSection.RSbot(BinaryResources.GetInt(1)).C
+                effectiveDepth = concreteSection.Height - concreteSection.RSbot(BinaryResources.GetInt(1)).CentreCoord
             End If
             Dim reinfRatio = concreteSection.Return_ACI_pw(effectiveDepth)
             Dim spacing = concreteSection.ShearSpacingVertical
@@ -160,9 +160,9 @@ Partial Module ShearDesign
             Dim minDepth = concreteSection.Height / BinaryResources.GetDouble(DepthDivisor)
             Dim effectiveDepth As Double
             If TopFibreCheck = 0 Then
-                effectiveDepth = concreteSection.Height - concreteSection.RStop(BinaryResources.GetInt(1)).C
+                effectiveDepth = concreteSection.Height - concreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord
             Else
-                effectiveDepth = concreteSection.Height - concreteSection.RSbot(BinaryResources.GetInt(1)).C
+                effectiveDepth = concreteSection.Height - concreteSection.RSbot(BinaryResources.GetInt(1)).CentreCoord
             End If
             Dim reinfRatio = concreteSection.Return_ACI_pw(effectiveDepth)
             Dim spacing = concreteSection.ShearSpacingVertical
@@ -256,16 +256,16 @@ Partial Module ShearDesign
             Dim concreteStress = ACI_318_2011_Shear_stress_vc(concreteSection.ConcreteStrength, report, project)
             Dim effectiveDepth As Double
             If TopFibreCheck = 0 Then
-                effectiveDepth = concreteSection.Height - concreteSection.RStop(BinaryResources.GetInt(1)).C
+                effectiveDepth = concreteSection.Height - concreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord
             Else
-                effectiveDepth = concreteSection.Height - concreteSection.RSbot(BinaryResources.GetInt(1)).C
+                effectiveDepth = concreteSection.Height - concreteSection.RSbot(BinaryResources.GetInt(1)).CentreCoord
             End If
             Dim spacing = concreteSection.ShearSpacingVertical
             Dim shearArea As Double = ACI_ReturnConcreteShearArea(concreteSection, BinaryResources.GetInt(0) <> 0, report, TopFibreCheck, project)
             Dim designConcreteShear = ACI_Return_PHI_Vc(shearArea, code.AllowShear, concreteStress, report, project)
             Dim steelShear As Double
             If concreteSection.ShearSpacingHorizontal > BinaryResources.GetDouble(8) And concreteSection.ShearSpacingVertical > BinaryResources.GetDouble(8) Then
-                Dim shearReinfArea As Double = (concreteSection.ShearRebar.Ast * concreteSection.FlangeWidth) / concreteSection.ShearSpacingHorizontal
+                Dim shearReinfArea As Double = (concreteSection.ShearRebar.SteelArea * concreteSection.FlangeWidth) / concreteSection.ShearSpacingHorizontal
                 steelShear = ACI_Shear_ResistanceSteel(code.AllowShear, shearReinfArea, concreteSection.SteelYieldStrength, spacing, effectiveDepth, report, project)
 
                 Dim maxSteelShear = ACI_MaxShearReinforcementStrength(designConcreteShear, code.AllowShear, report, project)
@@ -366,9 +366,9 @@ Partial Module ShearDesign
             Dim steelArea As Double
             Dim effectiveDepth As Double
             If TopFibreCheck = 0 Then
-                effectiveDepth = concreteSection.Height - concreteSection.RStop(BinaryResources.GetInt(1)).C
+                effectiveDepth = concreteSection.Height - concreteSection.RStop(BinaryResources.GetInt(1)).CentreCoord
             Else
-                effectiveDepth = concreteSection.Height - concreteSection.RSbot(BinaryResources.GetInt(1)).C
+                effectiveDepth = concreteSection.Height - concreteSection.RSbot(BinaryResources.GetInt(1)).CentreCoord
             End If
             Dim reinfRatio = concreteSection.Return_ACI_pw(effectiveDepth)
             Dim minDepth = concreteSection.Height / BinaryResources.GetDouble(DepthDivisor)

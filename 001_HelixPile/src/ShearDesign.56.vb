@@ -216,9 +216,9 @@ Partial Module ShearDesign
             Dim Vs As Double
 
             If Final_Iteration = False Then
-                d = Case_Type.Height - Case_Type.RStop(1).C
+                d = Case_Type.Height - Case_Type.RStop(1).CentreCoord
             Else
-                d = Case_Type.Height - Case_Type.RSbot(1).C
+                d = Case_Type.Height - Case_Type.RSbot(1).CentreCoord
             End If
             Dim pw As Double = Case_Type.Return_ACI_pw(d)
 
@@ -280,9 +280,9 @@ Partial Module ShearDesign
             Dim beta As Double
 
             If Final_Iteration = False Then
-                d = Case_Type.Height - Case_Type.RStop(1).C
+                d = Case_Type.Height - Case_Type.RStop(1).CentreCoord
             Else
-                d = Case_Type.Height - Case_Type.RSbot(1).C
+                d = Case_Type.Height - Case_Type.RSbot(1).CentreCoord
             End If
             Dim pw As Double = Case_Type.Return_ACI_pw(d)
 

@@ -18,7 +18,7 @@ Partial Module ShearDesign
 
             Dim Conc_new As New SectionModule.ConcreteSection(BinaryResources.GetInt(1))
             Conc.Copy(Conc_new)
-            Dim As_vconf As Double = Conc.ShearRebar.Ast * BinaryResources.GetDouble(DepthDivisor)
+            Dim As_vconf As Double = Conc.ShearRebar.SteelArea * BinaryResources.GetDouble(DepthDivisor)
 
             Dim dvy As Double = Conc_new.ConcreteStrength
             Dim dvz As Double = ReinforcementStirups.AllowShear
@@ -33,7 +33,7 @@ Partial Module ShearDesign
 
             Dim dvc As Double
 
-            dvc = Conc_new.Height - BinaryResources.GetDouble(DepthDivisor) * Conc_new.RStop(BinaryResources.GetInt(1)).C
+            dvc = Conc_new.Height - BinaryResources.GetDouble(DepthDivisor) * Conc_new.RStop(BinaryResources.GetInt(1)).CentreCoord
 
             Report.Add_TwoParameterSubtract(TextDecoder.Decode("", 62985), TextDecoder.Decode("", 57848), TextDecoder.Decode("", 58429), "", TextDecoder.Decode("", 61671), "", CStr(Round(dvc, BinaryResources.GetInt(2))), UnitType.Finish)
 

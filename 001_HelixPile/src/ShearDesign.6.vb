@@ -26,7 +26,7 @@ Partial Module ShearDesign
             Dim Str_Bot(LastResult + BinaryResources.GetInt(0) - 1) As String
             Dim ErrorStrings(LastResult + BinaryResources.GetInt(0) - 1) As String
             Dim NumOfRebarsToUse_OptSect As Integer = -1
-            Dim OptSectIndex As Integer = CInt(ReturnedSect.RStop(BinaryResources.GetInt(1)).N)
+            Dim OptSectIndex As Integer = CInt(ReturnedSect.RStop(BinaryResources.GetInt(1)).Position2)
             Dim RebarDToUse_OptSect As Integer = -1
             Dim MinMinBarD As Double = BinaryResources.GetDouble(314)
             Dim IncludeFlaggedBars As Boolean = CBool(BinaryResources.GetInt(1))
@@ -39,11 +39,11 @@ Partial Module ShearDesign
                     Dim positive_M_Logic As Boolean = CBool(BinaryResources.GetInt(0))
                     If Not IncludeFlaggedBars AndAlso CountryLookup.Rebars(iBar).a Then positive_M_Logic = CBool(BinaryResources.GetInt(1))
                     If positive_M_Logic AndAlso (returnedNumofDesignSections = BinaryResources.GetInt(1) Or CountryLookup.Rebars(iBar).Standard = returnedNumofDesignSections Or Math.Min(CountryLookup.Rebars(iBar).Standard, returnedNumofDesignSections) = BinaryResources.GetInt(3)) Then
-                        If If(Not (CountryLookup.Rebars(iBar).D >= ReturnedD_min_top), 1, 0) = BinaryResources.GetInt(1) And If(Not (CountryLookup.Rebars(iBar).D <= ReturnedD_max_top), 1, 0) = BinaryResources.GetInt(1) Then
-                            If If(Not (CountryLookup.Rebars(iBar).D >= D_min_top), 1, 0) = BinaryResources.GetInt(1) And If(Not (CountryLookup.Rebars(iBar).D <= D_max_top), 1, 0) = BinaryResources.GetInt(1) Then
+                        If If(Not (CountryLookup.Rebars(iBar).Diameter >= ReturnedD_min_top), 1, 0) = BinaryResources.GetInt(1) And If(Not (CountryLookup.Rebars(iBar).Diameter <= ReturnedD_max_top), 1, 0) = BinaryResources.GetInt(1) Then
+                            If If(Not (CountryLookup.Rebars(iBar).Diameter >= D_min_top), 1, 0) = BinaryResources.GetInt(1) And If(Not (CountryLookup.Rebars(iBar).Diameter <= D_max_top), 1, 0) = BinaryResources.GetInt(1) Then
                                 NumOfRebarsToUse_OptSect += BinaryResources.GetInt(0)
-                                If CountryLookup.Rebars(iBar).D < MinMinBarD Then
-                                    MinMinBarD = CountryLookup.Rebars(iBar).D
+                                If CountryLookup.Rebars(iBar).Diameter < MinMinBarD Then
+                                    MinMinBarD = CountryLookup.Rebars(iBar).Diameter
                                     RebarDToUse_OptSect = iBar
                                 End If
                             End If
@@ -55,10 +55,10 @@ Partial Module ShearDesign
                     Dim positive_M_Logic As Boolean = CBool(BinaryResources.GetInt(0))
                     If Not IncludeFlaggedBars AndAlso CountryLookup.Rebars(jBar).a Then positive_M_Logic = CBool(BinaryResources.GetInt(1))
                     If positive_M_Logic AndAlso (CountryLookup.Rebars(jBar).Standard = returnedNumofDesignSections Or returnedNumofDesignSections = BinaryResources.GetInt(1) Or Math.Min(CountryLookup.Rebars(jBar).Standard, returnedNumofDesignSections) = BinaryResources.GetInt(3)) Then
-                        If If(Not (CountryLookup.Rebars(jBar).D >= D_min_top), 1, 0) = BinaryResources.GetInt(1) And If(Not (CountryLookup.Rebars(jBar).D <= D_max_top), 1, 0) = BinaryResources.GetInt(1) Then
+                        If If(Not (CountryLookup.Rebars(jBar).Diameter >= D_min_top), 1, 0) = BinaryResources.GetInt(1) And If(Not (CountryLookup.Rebars(jBar).Diameter <= D_max_top), 1, 0) = BinaryResources.GetInt(1) Then
                             NumOfRebarsToUse_OptSect += BinaryResources.GetInt(0)
-                            If CountryLookup.Rebars(jBar).D < MinMinBarD Then
-                                MinMinBarD = CountryLookup.Rebars(jBar).D
+                            If CountryLookup.Rebars(jBar).Diameter < MinMinBarD Then
+                                MinMinBarD = CountryLookup.Rebars(jBar).Diameter
                                 RebarDToUse_OptSect = jBar
                             End If
                         End If
@@ -70,12 +70,12 @@ Partial Module ShearDesign
                 LastResult = SectDesignResult.GetUpperBound(BinaryResources.GetInt(1))
                 Design_M = New SectionModule.ConcreteSection(BinaryResources.GetInt(1))
                 ReturnedSect.Copy(Design_M)
-                Design_M.RSbot(BinaryResources.GetInt(1)).R.Ast = CountryLookup.Rebars(RebarDToUse_OptSect).Ast
-                Design_M.RSbot(BinaryResources.GetInt(1)).R.D = CountryLookup.Rebars(RebarDToUse_OptSect).D
-                Design_M.RSbot(BinaryResources.GetInt(1)).R.Name = CountryLookup.Rebars(RebarDToUse_OptSect).Name
-                Design_M.RStop(BinaryResources.GetInt(1)).R.Ast = CountryLookup.Rebars(RebarDToUse_OptSect).Ast
-                Design_M.RStop(BinaryResources.GetInt(1)).R.D = CountryLookup.Rebars(RebarDToUse_OptSect).D
-                Design_M.RStop(BinaryResources.GetInt(1)).R.Name = CountryLookup.Rebars(RebarDToUse_OptSect).Name
+                Design_M.RSbot(BinaryResources.GetInt(1)).Bar.Ast = CountryLookup.Rebars(RebarDToUse_OptSect).SteelArea
+                Design_M.RSbot(BinaryResources.GetInt(1)).Bar.D = CountryLookup.Rebars(RebarDToUse_OptSect).Diameter
+                Design_M.RSbot(BinaryResources.GetInt(1)).Bar.Name = CountryLookup.Rebars(RebarDToUse_OptSect).Name
+                Design_M.RStop(BinaryResources.GetInt(1)).Bar.Ast = CountryLookup.Rebars(RebarDToUse_OptSect).SteelArea
+                Design_M.RStop(BinaryResources.GetInt(1)).Bar.D = CountryLookup.Rebars(RebarDToUse_OptSect).Diameter
+                Design_M.RStop(BinaryResources.GetInt(1)).Bar.Name = CountryLookup.Rebars(RebarDToUse_OptSect).Name
 
                 Dim ConcSectArea As Double = ReturnedSect.Weight
 
@@ -106,7 +106,7 @@ Partial Module ShearDesign
                     If FluxAreaReq Then
                         Dim DtempZed As Double = BinaryResources.GetDouble(43)
                         If RoundOptions.UnitSystem > BinaryResources.GetInt(0) Then DtempZed = RoundOptions.Scale * BinaryResources.GetDouble(1010)
-                        Dim DtempZed_int As Integer = CInt(((ReturnedSect.Height - ReturnedSect.RStop(BinaryResources.GetInt(1)).C * BinaryResources.GetDouble(DepthDivisor)) * BinaryResources.GetDouble(10)) / DtempZed)
+                        Dim DtempZed_int As Integer = CInt(((ReturnedSect.Height - ReturnedSect.RStop(BinaryResources.GetInt(1)).CentreCoord * BinaryResources.GetDouble(DepthDivisor)) * BinaryResources.GetDouble(10)) / DtempZed)
 
                         ReturnRequiredBarsAreaList(MaxReqArea, BinaryResources.GetInt(0) <> 0, returnedNumofDesignSections, ReturnedD_min_top, ReturnedD_max_top, D_min_top, D_max_top, RequiredTotalAreaList, TensionRebarsIndex, StringRebarOptions, BinaryResources.GetInt(IndexSeventeen), returnReferencedData, MinBarStandard, DtempZed_int, BinaryResources.GetInt(0) <> 0)
                         SortReinforcementOptionsList(TensionRebarsIndex, RequiredTotalAreaList, StringRebarOptions, BinaryResources.GetInt(IndexTwentyOne))
@@ -118,11 +118,11 @@ Partial Module ShearDesign
                         Dim selectedNumber As Integer = (New HelixPile.FRM_OptimizeSlabsSelect(StrReturnedListWindow, FormHeader, FormTopLabel)).MyVAL
 
                         If selectedNumber >= BinaryResources.GetInt(1) Then
-                            ReturnedSect.RStop(BinaryResources.GetInt(1)).R.Ast = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Ast
-                            ReturnedSect.RStop(BinaryResources.GetInt(1)).R.D = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).D
-                            ReturnedSect.RStop(BinaryResources.GetInt(1)).R.Name = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Name
-                            ReturnedSect.RStop(BinaryResources.GetInt(1)).R.Standard = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Standard
-                            ReturnedSect.RStop(BinaryResources.GetInt(1)).N = StringRebarOptions(selectedNumber)
+                            ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Ast = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).SteelArea
+                            ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.D = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Diameter
+                            ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Name = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Name
+                            ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Standard = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Standard
+                            ReturnedSect.RStop(BinaryResources.GetInt(1)).Position2 = StringRebarOptions(selectedNumber)
                             IsOptimized = BinaryResources.GetInt(0) <> 0
                         End If
                     End If
@@ -223,19 +223,19 @@ Partial Module ShearDesign
                             Dim selectedNumber As Integer = SelectDialogForm.MyVAL
                             Dim selectedNumber2 As Integer = SelectDialogForm.MyVAL2
                             If selectedNumber >= BinaryResources.GetInt(1) Then
-                                ReturnedSect.RStop(BinaryResources.GetInt(1)).R.Ast = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Ast
-                                ReturnedSect.RStop(BinaryResources.GetInt(1)).R.D = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).D
-                                ReturnedSect.RStop(BinaryResources.GetInt(1)).R.Name = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Name
-                                ReturnedSect.RStop(BinaryResources.GetInt(1)).R.Standard = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Standard
-                                ReturnedSect.RStop(BinaryResources.GetInt(1)).N = StringRebarOptions(selectedNumber)
+                                ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Ast = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).SteelArea
+                                ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.D = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Diameter
+                                ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Name = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Name
+                                ReturnedSect.RStop(BinaryResources.GetInt(1)).Bar.Standard = CountryLookup.Rebars(TensionRebarsIndex(selectedNumber)).Standard
+                                ReturnedSect.RStop(BinaryResources.GetInt(1)).Position2 = StringRebarOptions(selectedNumber)
                                 IsOptimized = BinaryResources.GetInt(0) <> 0
                             End If
                             If selectedNumber2 >= BinaryResources.GetInt(1) Then
-                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).R.Ast = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).Ast
-                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).R.D = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).D
-                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).R.Name = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).Name
-                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).R.Standard = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).Standard
-                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).N = StringRebarOptions_top(selectedNumber2)
+                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).Bar.Ast = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).SteelArea
+                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).Bar.D = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).Diameter
+                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).Bar.Name = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).Name
+                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).Bar.Standard = CountryLookup.Rebars(TensionRebarsIndex_top(selectedNumber2)).Standard
+                                ReturnedSect.RSbot(BinaryResources.GetInt(1)).Position2 = StringRebarOptions_top(selectedNumber2)
                                 IsOptimized = BinaryResources.GetInt(0) <> 0
                             End If
                         End If

@@ -46,11 +46,11 @@ Partial Friend Module ShearDesign
                 If TopDirection Then
                     RSfy = CS_Bot_Plate.RStop(BinaryResources.GetInt(1)).CentreCoord
                     As_Steel = CS_Bot_Plate.RStop(BinaryResources.GetInt(1)).SteelArea
-                    Phi = CS_Bot_Plate.RStop(BinaryResources.GetInt(1)).Bar.D
+                    Phi = CS_Bot_Plate.RStop(BinaryResources.GetInt(1)).Bar.Diameter
                 Else
                     RSfy = CS_Bot_Plate.RSbot(BinaryResources.GetInt(1)).CentreCoord
                     As_Steel = CS_Bot_Plate.RSbot(BinaryResources.GetInt(1)).SteelArea
-                    Phi = CS_Bot_Plate.RSbot(BinaryResources.GetInt(1)).Bar.D
+                    Phi = CS_Bot_Plate.RSbot(BinaryResources.GetInt(1)).Bar.Diameter
                 End If
                 d_eHHEIGHT_DEPTH = dz - RSfy
                 D_z_eHEIGHT_DEPTH *= FinalFile.Span

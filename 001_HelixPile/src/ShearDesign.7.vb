@@ -39,7 +39,7 @@ Partial Module ShearDesign
             Dim LoadCaseString As String() = New String(UpperBoundIndes) {}
             Dim i_Reinf As Integer
             Dim nGoodReinf As Integer = -1
-            Dim iMinTopAst As Integer = CInt(Conc.RStop(0).N)
+            Dim iMinTopAst As Integer = CInt(Conc.RStop(0).Position2)
             Dim iMinRebarBot As Integer = -1
             Dim dMinRebarBot As Double = BinaryResources.GetDouble(314)
             Dim dMinDiam As Double = dMinBarDiameter
@@ -72,12 +72,12 @@ Partial Module ShearDesign
                 UpperBoundIndes = cLoads.GetUpperBound(0)
                 SectionCopy = New SectionModule.ConcreteSection(0)
                 Conc.Copy(SectionCopy)
-                SectionCopy.RSbot(0).R.SteelArea = CountryLookup.Rebars(iMinRebarBot).SteelArea
-                SectionCopy.RSbot(0).R.Diameter = CountryLookup.Rebars(iMinRebarBot).Diameter
-                SectionCopy.RSbot(0).R.Name = CountryLookup.Rebars(iMinRebarBot).Name
-                SectionCopy.RStop(0).R.SteelArea = CountryLookup.Rebars(iMinRebarBot).SteelArea
-                SectionCopy.RStop(0).R.Diameter = CountryLookup.Rebars(iMinRebarBot).Diameter
-                SectionCopy.RStop(0).R.Name = CountryLookup.Rebars(iMinRebarBot).Name
+                SectionCopy.RSbot(0).Bar.SteelArea = CountryLookup.Rebars(iMinRebarBot).SteelArea
+                SectionCopy.RSbot(0).Bar.Diameter = CountryLookup.Rebars(iMinRebarBot).Diameter
+                SectionCopy.RSbot(0).Bar.Name = CountryLookup.Rebars(iMinRebarBot).Name
+                SectionCopy.RStop(0).Bar.SteelArea = CountryLookup.Rebars(iMinRebarBot).SteelArea
+                SectionCopy.RStop(0).Bar.Diameter = CountryLookup.Rebars(iMinRebarBot).Diameter
+                SectionCopy.RStop(0).Bar.Name = CountryLookup.Rebars(iMinRebarBot).Name
 
                 If bNeedisHorizbots Then
                     dSelfWeightMoment = SlabDesign.W_Slab(Conc, concreteSec.UnitSystem, concreteSec, P_pointsBot(Conc.ConcMatIndex).UnitWeight) * Math.Pow(hf, BinaryResources.GetDouble(DepthDivisor)) / BinaryResources.GetDouble(93)
@@ -115,11 +115,11 @@ Partial Module ShearDesign
                         Dim iChoice As Integer = New HelixPile.FRM_OptimizeSlabsSelect(optionsTop, sCaption, sTitle).MyVAL
 
                         If iChoice >= 0 Then
-                            Conc.RStop(0).R.SteelArea = CountryLookup.Rebars(barIndexesTop(iChoice)).SteelArea
-                            Conc.RStop(0).R.Diameter = CountryLookup.Rebars(barIndexesTop(iChoice)).Diameter
-                            Conc.RStop(0).R.Name = CountryLookup.Rebars(barIndexesTop(iChoice)).Name
-                            Conc.RStop(0).R.Standard = CountryLookup.Rebars(barIndexesTop(iChoice)).Standard
-                            Conc.RStop(0).N = numOfBarsTop(iChoice)
+                            Conc.RStop(0).Bar.SteelArea = CountryLookup.Rebars(barIndexesTop(iChoice)).SteelArea
+                            Conc.RStop(0).Bar.Diameter = CountryLookup.Rebars(barIndexesTop(iChoice)).Diameter
+                            Conc.RStop(0).Bar.Name = CountryLookup.Rebars(barIndexesTop(iChoice)).Name
+                            Conc.RStop(0).Bar.Standard = CountryLookup.Rebars(barIndexesTop(iChoice)).Standard
+                            Conc.RStop(0).Position2 = numOfBarsTop(iChoice)
                             bGoodOptimization = True
                         End If
                     End If
@@ -226,20 +226,20 @@ Partial Module ShearDesign
                         Dim iChoiceBot As Integer = frmSelect.MyVAL2
 
                         If iChoiceTop >= 0 Then
-                            Conc.RStop(0).R.SteelArea = CountryLookup.Rebars(barIndexesTop(iChoiceTop)).SteelArea
-                            Conc.RStop(0).R.Diameter = CountryLookup.Rebars(barIndexesTop(iChoiceTop)).Diameter
-                            Conc.RStop(0).R.Name = CountryLookup.Rebars(barIndexesTop(iChoiceTop)).Name
-                            Conc.RStop(0).R.Standard = CountryLookup.Rebars(barIndexesTop(iChoiceTop)).Standard
-                            Conc.RStop(0).N = numOfBarsTop(iChoiceTop)
+                            Conc.RStop(0).Bar.SteelArea = CountryLookup.Rebars(barIndexesTop(iChoiceTop)).SteelArea
+                            Conc.RStop(0).Bar.Diameter = CountryLookup.Rebars(barIndexesTop(iChoiceTop)).Diameter
+                            Conc.RStop(0).Bar.Name = CountryLookup.Rebars(barIndexesTop(iChoiceTop)).Name
+                            Conc.RStop(0).Bar.Standard = CountryLookup.Rebars(barIndexesTop(iChoiceTop)).Standard
+                            Conc.RStop(0).Position2 = numOfBarsTop(iChoiceTop)
                             bGoodOptimization = True
                         End If
 
                         If iChoiceBot >= 0 Then
-                            Conc.RSbot(0).R.SteelArea = CountryLookup.Rebars(barIndexesBot(iChoiceBot)).SteelArea
-                            Conc.RSbot(0).R.Diameter = CountryLookup.Rebars(barIndexesBot(iChoiceBot)).Diameter
-                            Conc.RSbot(0).R.Name = CountryLookup.Rebars(barIndexesBot(iChoiceBot)).Name
-                            Conc.RSbot(0).R.Standard = CountryLookup.Rebars(barIndexesBot(iChoiceBot)).Standard
-                            Conc.RSbot(0).N = numOfBarsBot(iChoiceBot)
+                            Conc.RSbot(0).Bar.SteelArea = CountryLookup.Rebars(barIndexesBot(iChoiceBot)).SteelArea
+                            Conc.RSbot(0).Bar.Diameter = CountryLookup.Rebars(barIndexesBot(iChoiceBot)).Diameter
+                            Conc.RSbot(0).Bar.Name = CountryLookup.Rebars(barIndexesBot(iChoiceBot)).Name
+                            Conc.RSbot(0).Bar.Standard = CountryLookup.Rebars(barIndexesBot(iChoiceBot)).Standard
+                            Conc.RSbot(0).Position2 = numOfBarsBot(iChoiceBot)
                             bGoodOptimization = True
                         End If
                     End If

@@ -80,11 +80,11 @@ Partial Module ShearDesign
             Dim barArea As Double
             Select Case layerFlag
                 Case 0
-                    placedCount = Konstrukcni_profil.RStop(1).N
-                    barArea = Konstrukcni_profil.RStop(1).R.Ast
+                    placedCount = Konstrukcni_profil.RStop(1).Position2
+                    barArea = Konstrukcni_profil.RStop(1).Bar.Ast
                 Case 1
-                    placedCount = Konstrukcni_profil.RSbot(1).N
-                    barArea = Konstrukcni_profil.RSbot(1).R.Ast
+                    placedCount = Konstrukcni_profil.RSbot(1).Position2
+                    barArea = Konstrukcni_profil.RSbot(1).Bar.Ast
             End Select
 
             Return placedCount * barArea

@@ -68,18 +68,18 @@ Partial Module SlabDesign
                 Select Case isPositive
                     Case True
                         If If(isPositive, 1, 0) = BinaryResources.GetInt(0) Then
-                            As1 = u00.RStop(BinaryResources.GetInt(1)).SteelArea : As2 = u00.RSbot(BinaryResources.GetInt(1)).SteelArea : d1 = u00.Height - u00.RStop(BinaryResources.GetInt(1)).C : d2 = u00.RSbot(BinaryResources.GetInt(1)).C
+                            As1 = u00.RStop(BinaryResources.GetInt(1)).SteelArea : As2 = u00.RSbot(BinaryResources.GetInt(1)).SteelArea : d1 = u00.Height - u00.RStop(BinaryResources.GetInt(1)).CentreCoord : d2 = u00.RSbot(BinaryResources.GetInt(1)).CentreCoord
                         End If
-                    Case Else : As1 = u00.RSbot(BinaryResources.GetInt(1)).SteelArea : As2 = u00.RStop(BinaryResources.GetInt(1)).SteelArea : d1 = u00.Height - u00.RSbot(BinaryResources.GetInt(1)).C : d2 = u00.RStop(BinaryResources.GetInt(1)).C
+                    Case Else : As1 = u00.RSbot(BinaryResources.GetInt(1)).SteelArea : As2 = u00.RStop(BinaryResources.GetInt(1)).SteelArea : d1 = u00.Height - u00.RSbot(BinaryResources.GetInt(1)).CentreCoord : d2 = u00.RStop(BinaryResources.GetInt(1)).CentreCoord
                 End Select
             Else
                 As1 = u00.RStop(BinaryResources.GetInt(1)).SteelArea : As2 = BinaryResources.GetDouble(8)
                 Select Case isPositive
                     Case True
                         If If(isPositive, 1, 0) = BinaryResources.GetInt(0) Then
-                            d1 = u00.Height - u00.RStop(BinaryResources.GetInt(1)).C : d2 = u00.RStop(BinaryResources.GetInt(1)).C
+                            d1 = u00.Height - u00.RStop(BinaryResources.GetInt(1)).CentreCoord : d2 = u00.RStop(BinaryResources.GetInt(1)).CentreCoord
                         End If
-                    Case Else : d2 = u00.Height - u00.RStop(BinaryResources.GetInt(1)).C : d1 = u00.RStop(BinaryResources.GetInt(1)).C
+                    Case Else : d2 = u00.Height - u00.RStop(BinaryResources.GetInt(1)).CentreCoord : d1 = u00.RStop(BinaryResources.GetInt(1)).CentreCoord
                 End Select
             End If
             As2 = As2 * (kc - BinaryResources.GetDouble(9)) / kc
@@ -169,7 +169,7 @@ a2x:    If unitSystem >= BinaryResources.GetInt(3) Then
         Dim d#, bf#, et#, eb#, a1#, a2#, Icr_un#, area_tran#, Ir_un#, qw#
         'CONCRETE STRESS EVEN FIBRE'
         qw = modulus / section.ElasticModulus
-        d = section.Height : bf = section.FlangeWidth : et = section.RStop(BinaryResources.GetInt(1)).C : eb = section.RSbot(BinaryResources.GetInt(1)).C
+        d = section.Height : bf = section.FlangeWidth : et = section.RStop(BinaryResources.GetInt(1)).CentreCoord : eb = section.RSbot(BinaryResources.GetInt(1)).CentreCoord
         a1 = section.RStop(BinaryResources.GetInt(1)).SteelArea : a2 = section.RSbot(BinaryResources.GetInt(1)).SteelArea
         Icr_un = bf * d * d / BinaryResources.GetDouble(11) + a1 * (qw - BinaryResources.GetDouble(9)) * (d - et) + a2 * (qw - BinaryResources.GetDouble(9)) * eb
         area_tran = bf * d + a1 * (qw - BinaryResources.GetDouble(9)) + a2 * (qw - BinaryResources.GetDouble(9))
@@ -196,7 +196,7 @@ a2x:    If unitSystem >= BinaryResources.GetInt(3) Then
         'assume only 1 top + bot rebar distributed evenly across
         Dim eb#, et#, db#, dt#, a1#, a2#, c01#, c1#, c1_crk#, qw#, Fu_c#, c2#, c3#,
             r1#, r2#, cqt#
-        eb = section.RSbot(BinaryResources.GetInt(1)).C : et = section.RStop(BinaryResources.GetInt(1)).C : db = section.Height - eb : dt = section.FlangeWidth : a1 = section.RStop(BinaryResources.GetInt(1)).SteelArea
+        eb = section.RSbot(BinaryResources.GetInt(1)).CentreCoord : et = section.RStop(BinaryResources.GetInt(1)).CentreCoord : db = section.Height - eb : dt = section.FlangeWidth : a1 = section.RStop(BinaryResources.GetInt(1)).SteelArea
         a2 = section.RSbot(BinaryResources.GetInt(1)).SteelArea : qw = kc / section.ElasticModulus
         c1_crk = dt / BinaryResources.GetDouble(11) : c01 = (qw - BinaryResources.GetDouble(9)) * a1 + qw * a2
         c1 = -(qw - BinaryResources.GetDouble(9)) * et * a1 - qw * a2 * db
@@ -217,7 +217,7 @@ a2x:    If unitSystem >= BinaryResources.GetInt(3) Then
         'assume only 1 top + bot rebar distributed evenly across 
         Dim eb#, et#, db#, bf#, a1#, a2#, c01#, c1#, c1_crk#, qw#, Fu_c#, c2#, c3#,
             r1#, r2#, cqt#
-        eb = section.RSbot(BinaryResources.GetInt(1)).C : et = section.RStop(BinaryResources.GetInt(1)).C : db = section.Height - eb : bf = section.FlangeWidth : a1 = section.RSbot(BinaryResources.GetInt(1)).SteelArea
+        eb = section.RSbot(BinaryResources.GetInt(1)).CentreCoord : et = section.RStop(BinaryResources.GetInt(1)).CentreCoord : db = section.Height - eb : bf = section.FlangeWidth : a1 = section.RSbot(BinaryResources.GetInt(1)).SteelArea
         a2 = section.RStop(BinaryResources.GetInt(1)).SteelArea : qw = kc / section.ElasticModulus
         c1_crk = bf / BinaryResources.GetDouble(11) : c01 = (qw - BinaryResources.GetDouble(9)) * a1 + qw * a2
         c1 = -(qw - BinaryResources.GetDouble(9)) * eb * a1 - qw * a2 * db
@@ -239,7 +239,7 @@ a2x:    If unitSystem >= BinaryResources.GetInt(3) Then
         Fyt = section.RStop(BinaryResources.GetInt(1)).SteelArea * section.SteelYieldStrength
         Fyb = section.RSbot(BinaryResources.GetInt(1)).SteelArea * section.SteelYieldStrength
         Fc_fy = BinaryResources.GetDouble(251) * section.Height * section.FlangeWidth
-        X_PLCentroid_Rect = (Fyt * (section.Height - section.RStop(BinaryResources.GetInt(1)).C - section.RSbot(BinaryResources.GetInt(1)).C) + Fc_fy * (section.Height / BinaryResources.GetDouble(11) - section.RSbot(BinaryResources.GetInt(1)).C)) / (Fyt + Fc_fy + Fyb)
+        X_PLCentroid_Rect = (Fyt * (section.Height - section.RStop(BinaryResources.GetInt(1)).CentreCoord - section.RSbot(BinaryResources.GetInt(1)).CentreCoord) + Fc_fy * (section.Height / BinaryResources.GetDouble(11) - section.RSbot(BinaryResources.GetInt(1)).CentreCoord)) / (Fyt + Fc_fy + Fyb)
     End Function
 
     Public Function eB_RectCol(ByRef section As SectionModule.ConcreteSection,
@@ -250,8 +250,8 @@ a2x:    If unitSystem >= BinaryResources.GetInt(3) Then
         Dim Astc As Double = section.RStop(BinaryResources.GetInt(1)).SteelArea
         Dim pt As Double, Fc As Double
         Dim FyBc As Double = section.RSbot(BinaryResources.GetInt(1)).SteelArea * section.SteelYieldStrength
-        Dim dt As Double = section.Height - section.RSbot(BinaryResources.GetInt(1)).C
-        Dim dc As Double = section.RStop(BinaryResources.GetInt(1)).C
+        Dim dt As Double = section.Height - section.RSbot(BinaryResources.GetInt(1)).CentreCoord
+        Dim dc As Double = section.RStop(BinaryResources.GetInt(1)).CentreCoord
         Dim Dc_centroid As Double = X_PLCentroid_Rect(section)
 
         'determine ec
@@ -266,7 +266,7 @@ a2x:    If unitSystem >= BinaryResources.GetInt(3) Then
         ec = C_PB * beta1
 
         Fc = BinaryResources.GetDouble(251) * section.ConcreteStrength * section.FlangeWidth * beta1 * C_PB
-        pt = Math.Min((C_PB - section.RStop(BinaryResources.GetInt(1)).C) * BinaryResources.GetDouble(1841) / C_PB, eyt) * E_bPC * Astc - BinaryResources.GetDouble(251) * section.ConcreteStrength * Astc
+        pt = Math.Min((C_PB - section.RStop(BinaryResources.GetInt(1)).CentreCoord) * BinaryResources.GetDouble(1841) / C_PB, eyt) * E_bPC * Astc - BinaryResources.GetDouble(251) * section.ConcreteStrength * Astc
         b_PB = Fc + pt - FyBc
         Dim C_moment As Double = Fc * (dt - ec / BinaryResources.GetDouble(11) - Dc_centroid)
         Dim T1_moment As Double = pt * (dt - dc - Dc_centroid)
@@ -343,8 +343,8 @@ a2x:    If unitSystem >= BinaryResources.GetInt(3) Then
     Public Function Pn_RegionII_RectConc(ByRef section As SectionModule.ConcreteSection, ByRef ex#,
                                          ByRef moment#, ByRef strain#) As Double
         Dim a1def As Double = BinaryResources.GetDouble(1841), a2 As Double = BinaryResources.GetDouble(251), Cc As Double, Ts As Double
-        Dim dt As Double = section.Height - section.RSbot(BinaryResources.GetInt(1)).C
-        Dim dc As Double = section.RStop(BinaryResources.GetInt(1)).C
+        Dim dt As Double = section.Height - section.RSbot(BinaryResources.GetInt(1)).CentreCoord
+        Dim dc As Double = section.RStop(BinaryResources.GetInt(1)).CentreCoord
         Dim X_bar As Double, Fy As Double = BinaryResources.GetDouble(624), A_p As Double, G1 As Double, G2 As Double, failed As Boolean = BinaryResources.GetInt(1) <> 0,
             ZC As Double, P_PB As Double, G3 As Double, F1 As Double, lead As Double, cn As Double, Fs As Double
         Dim lower_lm As Double = BinaryResources.GetDouble(16)
@@ -383,8 +383,8 @@ a2x:    If unitSystem >= BinaryResources.GetInt(3) Then
     End Function
 
     Public Function Pn_RegionIII_RectConc(ByRef section As SectionModule.ConcreteSection, ByRef ex#, ByRef moment#) As Double
-        Dim D_t As Double = section.Height - section.RSbot(BinaryResources.GetInt(1)).C
-        Dim D_C As Double = section.RStop(BinaryResources.GetInt(1)).C
+        Dim D_t As Double = section.Height - section.RSbot(BinaryResources.GetInt(1)).CentreCoord
+        Dim D_C As Double = section.RStop(BinaryResources.GetInt(1)).CentreCoord
         Dim X_bar As Double = X_PLCentroid_Rect(section)
         Dim mM As Double = section.SteelYieldStrength / (BinaryResources.GetDouble(251) * section.ConcreteStrength), rho_c As Double = section.RSbot(BinaryResources.GetInt(1)).SteelArea / (section.FlangeWidth * D_t),
             rho_t As Double = section.RStop(BinaryResources.GetInt(1)).SteelArea / (section.FlangeWidth * D_t)

@@ -17,18 +17,18 @@ Partial Friend Module SlabDesign
             v = xsect.Height
             If xsect.Type = BinaryResources.GetInt(15) Or xsect.Type = BinaryResources.GetInt(18) Or xsect.Type = BinaryResources.GetInt(19) Then xsect.FlangeWidth = xsect.Height 'Shear in a concrete section is usually considered over the shear width taken as "bh"
             If Vu >= BinaryResources.GetDouble(8) Then
-                eb = xsect.Height - xsect.RSbot(BinaryResources.GetInt(1)).C
-                Ast = xsect.RSbot(BinaryResources.GetInt(1)).Ast / (xsect.FlangeWidth * eb)
+                eb = xsect.Height - xsect.RSbot(BinaryResources.GetInt(1)).CentreCoord
+                Ast = xsect.RSbot(BinaryResources.GetInt(1)).SteelArea / (xsect.FlangeWidth * eb)
             Else
-                eb = xsect.Height - xsect.RStop(BinaryResources.GetInt(1)).C
-                Ast = xsect.RStop(BinaryResources.GetInt(1)).Ast / (xsect.FlangeWidth * eb)
+                eb = xsect.Height - xsect.RStop(BinaryResources.GetInt(1)).CentreCoord
+                Ast = xsect.RStop(BinaryResources.GetInt(1)).SteelArea / (xsect.FlangeWidth * eb)
             End If
             Ash = xsect.FlangeWidth * eb
             pc = xsect.FlangeWidth * xsect.Height 'Gross area
             If IsPlate Then
                 pc = xsect.Area
-                eb = xsect.Height - xsect.RSbot(BinaryResources.GetInt(1)).C
-                Ast = xsect.RStop(BinaryResources.GetInt(1)).Ast / pc
+                eb = xsect.Height - xsect.RSbot(BinaryResources.GetInt(1)).CentreCoord
+                Ast = xsect.RStop(BinaryResources.GetInt(1)).SteelArea / pc
             End If
             Mabs = Abs(Mu) * BinaryResources.GetDouble(95)
             Vmag = Abs(Vu)
@@ -90,7 +90,7 @@ Partial Friend Module SlabDesign
         Dim one As Integer = BinaryResources.GetInt(1)
         sect = New SectionModule.ConcreteSection(one)
         xsect.Copy(sect)
-        Av = xsect.ShearRebar.Ast * BinaryResources.GetDouble(11)
+        Av = xsect.ShearRebar.SteelArea * BinaryResources.GetDouble(11)
         Dim flag As Boolean
         If UnitSystem >= BinaryResources.GetInt(3) Then
             conv = UnitConversions.DetermineUnitConvertor(UnitConversions.MaterialTable(UnitSystem - BinaryResources.GetInt(0)), UnitConversions.MaterialTable(BinaryResources.GetInt(1)))
@@ -107,7 +107,7 @@ Partial Friend Module SlabDesign
         fy = sect.SteelYieldStrength
         fy = Min(fy, BinaryResources.GetDouble(98))
         Vc = phiV * Vconc_Cap_Rect(sect, Av, s, Mu, Vu, Nu, metricequations, BinaryResources.GetInt(0) <> 0)
-        dEff = sect.Height - BinaryResources.GetDouble(11) * sect.RStop(BinaryResources.GetInt(1)).C
+        dEff = sect.Height - BinaryResources.GetDouble(11) * sect.RStop(BinaryResources.GetInt(1)).CentreCoord
         dEff = Max(dEff, BinaryResources.GetDouble(155) * sect.Height)
         area = BinaryResources.GetDouble(10) * Pow(dEff, BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(15)
         Dim spiralFlag As Double = -If(CUInt(If(Spiral, 1, 0)) > CUInt(BinaryResources.GetInt(1)), 1, 0)
@@ -161,10 +161,10 @@ Partial Friend Module SlabDesign
         Dim fc As Double = xsect.ConcreteStrength * BinaryResources.GetDouble(86)
         Dim Ast, eb, area, Vmag, Mabs, Vc, Vcap As Double
         Try
-            eb = xsect.Height - BinaryResources.GetDouble(11) * xsect.RStop(BinaryResources.GetInt(1)).C
+            eb = xsect.Height - BinaryResources.GetDouble(11) * xsect.RStop(BinaryResources.GetInt(1)).CentreCoord
             eb = Max(eb, BinaryResources.GetDouble(155) * xsect.Height)
             area = BinaryResources.GetDouble(10) * Pow(eb, BinaryResources.GetDouble(11)) / BinaryResources.GetDouble(15)
-            Ast = xsect.RSbot(BinaryResources.GetInt(1)).Ast / area
+            Ast = xsect.RSbot(BinaryResources.GetInt(1)).SteelArea / area
             Mabs = Abs(Mu) * BinaryResources.GetDouble(95)
             Vmag = Abs(Vu)
             Vc = BinaryResources.GetDouble(315) * Sqrt(fc) * xsect.FlangeWidth * eb
@@ -199,11 +199,11 @@ Partial Friend Module SlabDesign
         Dim Vs As Double = 0
         Try
             If Mu >= BinaryResources.GetDouble(8) Then
-                eb = xsect.Height - xsect.RSbot(BinaryResources.GetInt(1)).C
-                rho = xsect.RSbot(BinaryResources.GetInt(1)).Ast / (xsect.FlangeWidth * eb)
+                eb = xsect.Height - xsect.RSbot(BinaryResources.GetInt(1)).CentreCoord
+                rho = xsect.RSbot(BinaryResources.GetInt(1)).SteelArea / (xsect.FlangeWidth * eb)
             Else
-                eb = xsect.Height - xsect.RStop(BinaryResources.GetInt(1)).C
-                rho = xsect.RStop(BinaryResources.GetInt(1)).Ast / (xsect.FlangeWidth * eb)
+                eb = xsect.Height - xsect.RStop(BinaryResources.GetInt(1)).CentreCoord
+                rho = xsect.RStop(BinaryResources.GetInt(1)).SteelArea / (xsect.FlangeWidth * eb)
             End If
             VcMax = BinaryResources.GetDouble(92) * Sqrt(fc) * xsect.FlangeWidth * eb
             Vc = BinaryResources.GetDouble(11) * Sqrt(fc) * xsect.FlangeWidth * eb
@@ -242,11 +242,11 @@ Partial Friend Module SlabDesign
             fc = sect.ConcreteStrength * BinaryResources.GetDouble(86)
             fy = sect.SteelYieldStrength * BinaryResources.GetDouble(86)
             If Mu >= BinaryResources.GetDouble(8) Then
-                eb = sect.Height - sect.RSbot(BinaryResources.GetInt(1)).C
-                rho = sect.RSbot(BinaryResources.GetInt(1)).Ast / (sect.FlangeWidth * eb)
+                eb = sect.Height - sect.RSbot(BinaryResources.GetInt(1)).CentreCoord
+                rho = sect.RSbot(BinaryResources.GetInt(1)).SteelArea / (sect.FlangeWidth * eb)
             Else
-                eb = sect.Height - sect.RStop(BinaryResources.GetInt(1)).C
-                rho = sect.RStop(BinaryResources.GetInt(1)).Ast / (sect.FlangeWidth * eb)
+                eb = sect.Height - sect.RStop(BinaryResources.GetInt(1)).CentreCoord
+                rho = sect.RStop(BinaryResources.GetInt(1)).SteelArea / (sect.FlangeWidth * eb)
             End If
             VcMax = BinaryResources.GetDouble(92) * Sqrt(fc) * sect.FlangeWidth * eb
             Vc = BinaryResources.GetDouble(11) * Sqrt(fc) * sect.FlangeWidth * eb
@@ -277,7 +277,7 @@ Partial Friend Module SlabDesign
         avConv = BinaryResources.GetDouble(8)
         svConv = xsect.ShearSpacingVertical
         Try
-            avConv = xsect.ShearRebar.Ast * xsect.FlangeWidth / xsect.ShearSpacingHorizontal
+            avConv = xsect.ShearRebar.SteelArea * xsect.FlangeWidth / xsect.ShearSpacingHorizontal
         Catch ex As Exception
             avConv = BinaryResources.GetDouble(8)
         End Try
@@ -295,11 +295,11 @@ Partial Friend Module SlabDesign
             fy = sect.SteelYieldStrength * BinaryResources.GetDouble(86)
             fy = Min(fy, BinaryResources.GetDouble(1888))
             If Mu >= BinaryResources.GetDouble(8) Then
-                eb = sect.Height - sect.RSbot(BinaryResources.GetInt(1)).C
-                rho = sect.RSbot(BinaryResources.GetInt(1)).Ast / (sect.FlangeWidth * eb)
+                eb = sect.Height - sect.RSbot(BinaryResources.GetInt(1)).CentreCoord
+                rho = sect.RSbot(BinaryResources.GetInt(1)).SteelArea / (sect.FlangeWidth * eb)
             Else
-                eb = sect.Height - sect.RStop(BinaryResources.GetInt(1)).C
-                rho = sect.RStop(BinaryResources.GetInt(1)).Ast / (sect.FlangeWidth * eb)
+                eb = sect.Height - sect.RStop(BinaryResources.GetInt(1)).CentreCoord
+                rho = sect.RStop(BinaryResources.GetInt(1)).SteelArea / (sect.FlangeWidth * eb)
             End If
             VcMax = BinaryResources.GetDouble(92) * Sqrt(fc) * sect.FlangeWidth * eb
             Vc = BinaryResources.GetDouble(11) * Sqrt(fc) * sect.FlangeWidth * eb

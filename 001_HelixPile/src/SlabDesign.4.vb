@@ -42,29 +42,29 @@ START_DESIGN:
                 Astr_Asc = SUP(diam).LiveLoads(k1)
 
                 Temp_Stress_Check_ratio1 = W_Slab(temp_bm, 0, un, fctk)
-                Dbf = temp_bm.Bf / BinaryResources.GetDouble(95)
+                Dbf = temp_bm.FlangeWidth / BinaryResources.GetDouble(95)
                 Mu_temp = SUP(diam).Spacing * (BinaryResources.GetDouble(52) * Temp_Stress_Check_ratio1 + plaxis_eqv_thck * Astr_Asc) * L0 ^ 2 / BinaryResources.GetDouble(93)
                 Dim proba As Integer = -1
                 For Hdiam = low To up Step stp
                     For i = 0 To diams.GetUpperBound(0)
-                        temp_bm.RSbot(0).R = diams(i)
-                        temp_bm.RSbot(0).Ast = temp_bm.RSbot(0).Ast * temp_bm.Bf / Hdiam
-                        temp_bm.RSbot(0).N = temp_bm.Bf / Hdiam
+                        temp_bm.RSbot(0).Bar = diams(i)
+                        temp_bm.RSbot(0).SteelArea = temp_bm.RSbot(0).SteelArea * temp_bm.FlangeWidth / Hdiam
+                        temp_bm.RSbot(0).Position2 = temp_bm.FlangeWidth / Hdiam
                         proba = proba + 1
                         ReDim Preserve Pall(proba)
                         ReDim Preserve Passed_temp_GEO(proba)
                         ReDim Preserve Pcr(proba)
                         ReDim Preserve Vol(proba)
                         ReDim Preserve Rdiams(proba)
-                        Vol(proba) = temp_bm.RSbot(0).N
-                        Rdiams(proba) = temp_bm.RSbot(0).R
+                        Vol(proba) = temp_bm.RSbot(0).Position2
+                        Rdiams(proba) = temp_bm.RSbot(0).Bar
 
                         As_Min = Concrete_Amin(0, temp_bm)
-                        If temp_bm.RSbot(0).Ast < As_Min Then
+                        If temp_bm.RSbot(0).SteelArea < As_Min Then
                             Passed_temp_GEO(proba) = False
                         Else
                             Dim M_EQU_max As Double = Concrete_Asmax_Comp(0, temp_bm)
-                            If temp_bm.RSbot(0).Ast + temp_bm.RStop(0).Ast > M_EQU_max Then
+                            If temp_bm.RSbot(0).SteelArea + temp_bm.RStop(0).SteelArea > M_EQU_max Then
                                 Passed_temp_GEO(proba) = False
                             Else
                                 Try
@@ -97,7 +97,7 @@ START_DESIGN:
                                     Passed_temp_GEO(proba) = False
                                     Temp_Stress_Check_ratio1 = 10000
                                 End Try
-                                Pall(proba) = temp_bm.RSbot(0).Ast
+                                Pall(proba) = temp_bm.RSbot(0).SteelArea
                                 Pcr(proba) = Temp_Stress_Check_ratio1
                             End If
                         End If
@@ -108,10 +108,10 @@ START_DESIGN:
                     If Passed_temp_GEO(t) = True And Pcr(t) <= 1.00000001 Then
 
                         If Pall(t) < Stress_Min Then
-                            temp_bm.RSbot(0).R = Rdiams(t)
-                            temp_bm.RSbot(0).Ast = Pall(t)
+                            temp_bm.RSbot(0).Bar = Rdiams(t)
+                            temp_bm.RSbot(0).SteelArea = Pall(t)
 
-                            temp_bm.RSbot(0).N = Vol(t)
+                            temp_bm.RSbot(0).Position2 = Vol(t)
                             DESIGN_OK = True
                             Stress_Min = Pall(t)
 
@@ -119,8 +119,8 @@ START_DESIGN:
                     End If
                 Next
 
-                If DESIGN_OK = False And multiH And temp_bm.H < MaxH Then
-                    temp_bm.H = temp_bm.H + Hstp
+                If DESIGN_OK = False And multiH And temp_bm.Height < MaxH Then
+                    temp_bm.Height = temp_bm.Height + Hstp
                     GoTo START_DESIGN
                 Else
                     If DESIGN_OK Then
@@ -167,30 +167,30 @@ START_DESIGN:
                 End If
 START_DESIGN_IMP:
                 Temp_Stress_Check_ratio1 = W_Slab(temp_bm, 0, un, fctk)
-                Dbf = temp_bm.Bf / BinaryResources.GetDouble(95)
+                Dbf = temp_bm.FlangeWidth / BinaryResources.GetDouble(95)
                 Astr_Asc = SUP_imp(diam).LiveLoads(k1)
                 Mu_temp = SUP_imp(diam).Spacing * (BinaryResources.GetDouble(52) * Temp_Stress_Check_ratio1 + plaxis_eqv_thck * Astr_Asc) * L0 ^ 2 / BinaryResources.GetDouble(93)
                 Dim proba As Integer = -1
                 For Hdiam = low To up Step stp
                     For i = 0 To diams.GetUpperBound(0)
-                        temp_bm.RSbot(0).R = diams(i)
-                        temp_bm.RSbot(0).Ast = temp_bm.RSbot(0).Ast * temp_bm.Bf / Hdiam
-                        temp_bm.RSbot(0).N = temp_bm.Bf / Hdiam
+                        temp_bm.RSbot(0).Bar = diams(i)
+                        temp_bm.RSbot(0).SteelArea = temp_bm.RSbot(0).SteelArea * temp_bm.FlangeWidth / Hdiam
+                        temp_bm.RSbot(0).Position2 = temp_bm.FlangeWidth / Hdiam
                         proba = proba + 1
                         ReDim Preserve Pall(proba)
                         ReDim Preserve Passed_temp_GEO(proba)
                         ReDim Preserve Pcr(proba)
                         ReDim Preserve Vol(proba)
                         ReDim Preserve Rdiams(proba)
-                        Vol(proba) = temp_bm.RSbot(0).N
-                        Rdiams(proba) = temp_bm.RSbot(0).R
+                        Vol(proba) = temp_bm.RSbot(0).Position2
+                        Rdiams(proba) = temp_bm.RSbot(0).Bar
 
                         As_Min = Concrete_Amin(0, temp_bm)
-                        If temp_bm.RSbot(0).Ast < As_Min Then
+                        If temp_bm.RSbot(0).SteelArea < As_Min Then
                             Passed_temp_GEO(proba) = False
                         Else
                             Dim M_EQU_max As Double = Concrete_Asmax_Comp(0, temp_bm)
-                            If temp_bm.RSbot(0).Ast + temp_bm.RStop(0).Ast > M_EQU_max Then
+                            If temp_bm.RSbot(0).SteelArea + temp_bm.RStop(0).SteelArea > M_EQU_max Then
                                 Passed_temp_GEO(proba) = False
                             Else
 
@@ -223,7 +223,7 @@ START_DESIGN_IMP:
                                     Passed_temp_GEO(proba) = False
                                     Temp_Stress_Check_ratio1 = 10000
                                 End Try
-                                Pall(proba) = temp_bm.RSbot(0).Ast
+                                Pall(proba) = temp_bm.RSbot(0).SteelArea
                                 Pcr(proba) = Temp_Stress_Check_ratio1
 
                             End If
@@ -235,10 +235,10 @@ START_DESIGN_IMP:
                     If Passed_temp_GEO(t) = True And Pcr(t) <= 1.00000001 Then
 
                         If Pall(t) < Stress_Min Then
-                            temp_bm.RSbot(0).R = Rdiams(t)
-                            temp_bm.RSbot(0).Ast = Pall(t)
+                            temp_bm.RSbot(0).Bar = Rdiams(t)
+                            temp_bm.RSbot(0).SteelArea = Pall(t)
 
-                            temp_bm.RSbot(0).N = Vol(t)
+                            temp_bm.RSbot(0).Position2 = Vol(t)
                             DESIGN_OK = True
                             Stress_Min = Pall(t)
 
@@ -246,8 +246,8 @@ START_DESIGN_IMP:
                     End If
                 Next
 
-                If DESIGN_OK = False And multiH And temp_bm.H < MaxH_imp Then
-                    temp_bm.H = temp_bm.H + Hstp_imp
+                If DESIGN_OK = False And multiH And temp_bm.Height < MaxH_imp Then
+                    temp_bm.Height = temp_bm.Height + Hstp_imp
                     GoTo START_DESIGN_IMP
                 Else
                     If DESIGN_OK Then

@@ -46,7 +46,7 @@ Partial Module SlabDesign
             Dim lastBar As Integer = UBound(rebars)
 
 
-            If section.RStop(0).R.Name.Substring(0, 1) = TextDecoder.Decode("", 57775) Then
+            If section.RStop(0).Bar.Name.Substring(0, 1) = TextDecoder.Decode("", 57775) Then
                 For index = 0 To lastBar
                     If rebars(index).Name.Substring(0, 1) = TextDecoder.Decode("", 63335) Then
                         lastBar = index - 1
@@ -55,7 +55,7 @@ Partial Module SlabDesign
                 Next
             End If
 
-            If section.RStop(0).R.Name.Substring(0, 1) = TextDecoder.Decode("", 63335) Then
+            If section.RStop(0).Bar.Name.Substring(0, 1) = TextDecoder.Decode("", 63335) Then
                 For index = 0 To lastBar
                     If rebars(index).Name.Substring(0, 1) = TextDecoder.Decode("", 63335) Then
                         firstBar = index
@@ -77,9 +77,9 @@ Stck:
                 For spacing = minSpacing To maxSpacing Step spacingStep
 
                     For index = firstBar To lastBar
-                        trialSection.RSbot(0).R = rebars(index)
-                        trialSection.RSbot(0).Ast = trialSection.RSbot(0).R.SteelArea * trialSection.FlangeWidth / spacing
-                        trialSection.RSbot(0).N = trialSection.FlangeWidth / spacing
+                        trialSection.RSbot(0).Bar = rebars(index)
+                        trialSection.RSbot(0).SteelArea = trialSection.RSbot(0).Bar.SteelArea * trialSection.FlangeWidth / spacing
+                        trialSection.RSbot(0).Position2 = trialSection.FlangeWidth / spacing
 
                         count = count + 1
                         ReDim Preserve steelAreas(count)
@@ -88,18 +88,18 @@ Stck:
                         ReDim Preserve barCounts(count)
                         ReDim Preserve barTypes(count)
                         ReDim Preserve belowMinimum(count)
-                        barCounts(count) = trialSection.RSbot(0).N
-                        barTypes(count) = trialSection.RSbot(0).R
+                        barCounts(count) = trialSection.RSbot(0).Position2
+                        barTypes(count) = trialSection.RSbot(0).Bar
 
-                        If spacing < trialSection.RSbot(0).R.Diameter * BinaryResources.GetDouble(101) Then
+                        If spacing < trialSection.RSbot(0).Bar.Diameter * BinaryResources.GetDouble(101) Then
                             isValid(count) = False
                         Else
                             minSteel = Concrete_Amin(0, trialSection)
-                            If trialSection.RSbot(0).Ast < minSteel Then
+                            If trialSection.RSbot(0).SteelArea < minSteel Then
                                 belowMinimum(count) = True
                             End If
                             maxSteel = Concrete_Asmax_Comp(0, trialSection)
-                            If trialSection.RSbot(0).Ast + trialSection.RStop(0).Ast > maxSteel Then
+                            If trialSection.RSbot(0).SteelArea + trialSection.RStop(0).SteelArea > maxSteel Then
                                 isValid(count) = False
                             Else
 
@@ -149,7 +149,7 @@ Stck:
                                     ratio = BinaryResources.GetDouble(314)
                                 End Try
 
-                                steelAreas(count) = trialSection.RSbot(0).Ast
+                                steelAreas(count) = trialSection.RSbot(0).SteelArea
                                 ratios(count) = ratio
 
                             End If
@@ -170,9 +170,9 @@ Stck:
                         If steelAreas(index) < minArea Then
 
 
-                            trialSection.RSbot(0).R = barTypes(index)
-                            trialSection.RSbot(0).Ast = steelAreas(index)
-                            trialSection.RSbot(0).N = barCounts(index)
+                            trialSection.RSbot(0).Bar = barTypes(index)
+                            trialSection.RSbot(0).SteelArea = steelAreas(index)
+                            trialSection.RSbot(0).Position2 = barCounts(index)
                             found = True
                             minArea = steelAreas(index)
                             bestIndex = index
@@ -223,9 +223,9 @@ Stck2:
 
                     For index = firstBar To lastBar
 
-                        trialSection.RSbot(0).R = rebars(index)
-                        trialSection.RSbot(0).Ast = trialSection.RSbot(0).R.SteelArea * trialSection.FlangeWidth / spacing
-                        trialSection.RSbot(0).N = trialSection.FlangeWidth / spacing
+                        trialSection.RSbot(0).Bar = rebars(index)
+                        trialSection.RSbot(0).SteelArea = trialSection.RSbot(0).Bar.SteelArea * trialSection.FlangeWidth / spacing
+                        trialSection.RSbot(0).Position2 = trialSection.FlangeWidth / spacing
                         count = count + 1
                         ReDim Preserve steelAreas(count)
                         ReDim Preserve isValid(count)
@@ -233,18 +233,18 @@ Stck2:
                         ReDim Preserve barCounts(count)
                         ReDim Preserve barTypes(count)
 
-                        barCounts(count) = trialSection.RSbot(0).N
-                        barTypes(count) = trialSection.RSbot(0).R
-                        If spacing < trialSection.RSbot(0).R.Diameter * BinaryResources.GetDouble(101) Then
+                        barCounts(count) = trialSection.RSbot(0).Position2
+                        barTypes(count) = trialSection.RSbot(0).Bar
+                        If spacing < trialSection.RSbot(0).Bar.Diameter * BinaryResources.GetDouble(101) Then
                             isValid(count) = False
                         Else
                             minSteel = Concrete_Amin(0, trialSection)
-                            If trialSection.RSbot(0).Ast < minSteel Then
+                            If trialSection.RSbot(0).SteelArea < minSteel Then
                                 isValid(count) = False
                             Else
 
                                 maxSteel = Concrete_Asmax_Comp(0, trialSection)
-                                If trialSection.RSbot(0).Ast + trialSection.RStop(0).Ast > maxSteel Then
+                                If trialSection.RSbot(0).SteelArea + trialSection.RStop(0).SteelArea > maxSteel Then
                                     isValid(count) = False
                                 Else
 
@@ -289,7 +289,7 @@ Stck2:
                                         ratio = BinaryResources.GetDouble(314)
                                     End Try
 
-                                    steelAreas(count) = trialSection.RSbot(0).Ast
+                                    steelAreas(count) = trialSection.RSbot(0).SteelArea
                                     ratios(count) = ratio
                                 End If
                             End If
@@ -310,9 +310,9 @@ Stck2:
 
                         If steelAreas(index) < minArea Then
 
-                            trialSection.RSbot(0).R = barTypes(index)
-                            trialSection.RSbot(0).Ast = steelAreas(index)
-                            trialSection.RSbot(0).N = barCounts(index)
+                            trialSection.RSbot(0).Bar = barTypes(index)
+                            trialSection.RSbot(0).SteelArea = steelAreas(index)
+                            trialSection.RSbot(0).Position2 = barCounts(index)
 
                             found = True
 

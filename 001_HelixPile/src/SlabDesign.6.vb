@@ -28,7 +28,7 @@ Partial Module SlabDesign
             Dim cycle_layer As Integer = 0
             Dim cycle_rebar As Integer = Reinforcement.GetUpperBound(0)
 
-            If ConcSection.RStop(0).R.Name.Substring(0, 1) = "" Then  'vexiltor de haber reacero en la primera capa
+            If ConcSection.RStop(0).Bar.Name.Substring(0, 1) = "" Then  'vexiltor de haber reacero en la primera capa
                 For b2 = 0 To cycle_rebar
                     If Reinforcement(b2).Name.Substring(0, 1) = "" Then
                         cycle_rebar = b2 - 1
@@ -39,7 +39,7 @@ Partial Module SlabDesign
 
             Dim cycle_layer2 As Integer
 
-            If ConcSection.RStop(0).R.Name.Substring(0, 1) = "" Then  'vexiltor de haber reacero en la primera capa
+            If ConcSection.RStop(0).Bar.Name.Substring(0, 1) = "" Then  'vexiltor de haber reacero en la primera capa
                 cycle_layer2 = cycle_rebar
                 For b2 = cycle_layer To cycle_layer2
                     If Reinforcement(b2).Name.Substring(0, 1) = "" Then
@@ -64,19 +64,19 @@ Partial Module SlabDesign
                         For cdef = cldb1 To cldb2 Step Pu
 
                             For a2 = cycle_layer To cycle_rebar
-                                ConcSCube.RStop(0).R = Reinforcement(a2)
-                                ConcSCube.RStop(0).Ast = ConcSCube.RStop(0).R.Ast * ConcSCube.Bf / cdef
-                                ConcSCube.RStop(0).N = ConcSCube.Bf / cdef
+                                ConcSCube.RStop(0).Bar = Reinforcement(a2)
+                                ConcSCube.RStop(0).SteelArea = ConcSCube.RStop(0).Bar.Ast * ConcSCube.FlangeWidth / cdef
+                                ConcSCube.RStop(0).Position2 = ConcSCube.FlangeWidth / cdef
 
                                 step_index = step_index + 1
                                 ReDim Preserve AstQ(step_index), TensionCondition(step_index)
                                 ReDim Preserve MuQ(step_index), AuQ(step_index)
                                 ReDim Preserve MRu(step_index), PRu(step_index)
 
-                                AuQ(step_index) = ConcSCube.RStop(0).N
-                                MRu(step_index) = ConcSCube.RStop(0).R
+                                AuQ(step_index) = ConcSCube.RStop(0).Position2
+                                MRu(step_index) = ConcSCube.RStop(0).Bar
 
-                                If cdef < ConcSCube.RStop(0).R.D * 2.5 Then
+                                If cdef < ConcSCube.RStop(0).Bar.D * 2.5 Then
                                     TensionCondition(step_index) = False
 
                                 Else
@@ -84,13 +84,13 @@ Partial Module SlabDesign
                                     'proofing minimmum amin
                                     amin = Concrete_Amin(0, ConcSCube)
 
-                                    If ConcSCube.RStop(0).Ast < amin Then
+                                    If ConcSCube.RStop(0).SteelArea < amin Then
                                         PRu(step_index) = True
                                     End If
 
                                     'proofing asmax
                                     asmax = Concrete_Asmax_Comp(0, ConcSCube)
-                                    If ConcSCube.RStop(0).Ast + ConcSCube.RStop(0).Ast > asmax Then
+                                    If ConcSCube.RStop(0).SteelArea + ConcSCube.RStop(0).SteelArea > asmax Then
                                         TensionCondition(step_index) = False
 
                                     Else
@@ -143,7 +143,7 @@ Partial Module SlabDesign
                                             Ratio = System.Double.NaN
 
                                         End Try
-                                        AstQ(step_index) = ConcSCube.RStop(0).Ast
+                                        AstQ(step_index) = ConcSCube.RStop(0).SteelArea
                                         MuQ(step_index) = Ratio
 
                                     End If
@@ -161,9 +161,9 @@ Partial Module SlabDesign
 
                                 If AstQ(ii) < AstMin Then   'si hay varias alternativas se coge le de menor area de refuerzo
 
-                                    ConcSCube.RStop(0).R = MRu(ii)
-                                    ConcSCube.RStop(0).Ast = Round(AstQ(ii), 2)
-                                    ConcSCube.RStop(0).N = Round(AuQ(ii), 2)
+                                    ConcSCube.RStop(0).Bar = MRu(ii)
+                                    ConcSCube.RStop(0).SteelArea = Round(AstQ(ii), 2)
+                                    ConcSCube.RStop(0).Position2 = Round(AuQ(ii), 2)
                                     Success = True
                                     AstMin = AstQ(ii)
                                     index_min = ii
@@ -172,8 +172,8 @@ Partial Module SlabDesign
                             End If
                         Next
 
-                        If (Not Success And design) AndAlso ConcSCube.H < di Then
-                            ConcSCube.H = ConcSCube.H + gi
+                        If (Not Success And design) AndAlso ConcSCube.Height < di Then
+                            ConcSCube.Height = ConcSCube.Height + gi
                         Else
                             Exit Do
                         End If
@@ -213,29 +213,29 @@ Partial Module SlabDesign
                         For cdef = cldb1 To cldb2 Step Pu
 
                             For a2 = cycle_layer To cycle_rebar
-                                ConcSCube.RStop(0).R = Reinforcement(a2)
-                                ConcSCube.RStop(0).Ast = ConcSCube.RStop(0).R.Ast * ConcSCube.Bf / cdef
-                                ConcSCube.RStop(0).N = ConcSCube.Bf / cdef
+                                ConcSCube.RStop(0).Bar = Reinforcement(a2)
+                                ConcSCube.RStop(0).SteelArea = ConcSCube.RStop(0).Bar.Ast * ConcSCube.FlangeWidth / cdef
+                                ConcSCube.RStop(0).Position2 = ConcSCube.FlangeWidth / cdef
 
                                 step_index = step_index + 1
                                 ReDim Preserve AstQ(step_index), TensionCondition(step_index)
                                 ReDim Preserve MuQ(step_index), AuQ(step_index)
                                 ReDim Preserve MRu(step_index)
 
-                                AuQ(step_index) = ConcSCube.RStop(0).N
-                                MRu(step_index) = ConcSCube.RStop(0).R
+                                AuQ(step_index) = ConcSCube.RStop(0).Position2
+                                MRu(step_index) = ConcSCube.RStop(0).Bar
 
                                 'proofing minimmum amin
                                 amin = Concrete_Amin(0, ConcSCube)
 
-                                If ConcSCube.RStop(0).Ast < amin Then
+                                If ConcSCube.RStop(0).SteelArea < amin Then
                                     TensionCondition(step_index) = False
 
                                 Else
 
                                     'proofing asmax
                                     asmax = Concrete_Asmax_Comp(0, ConcSCube)
-                                    If ConcSCube.RStop(0).Ast + ConcSCube.RStop(0).Ast > asmax Then
+                                    If ConcSCube.RStop(0).SteelArea + ConcSCube.RStop(0).SteelArea > asmax Then
                                         TensionCondition(step_index) = False
 
                                     Else
@@ -283,7 +283,7 @@ Partial Module SlabDesign
                                             Ratio = System.Double.NaN
 
                                         End Try
-                                        AstQ(step_index) = ConcSCube.RStop(0).Ast
+                                        AstQ(step_index) = ConcSCube.RStop(0).SteelArea
                                         MuQ(step_index) = Ratio
 
                                     End If
@@ -299,9 +299,9 @@ Partial Module SlabDesign
 
                                 If AstQ(ii) < AstMin Then   'si hay varias alternativas se coge le de menor area de refuerzo
 
-                                    ConcSCube.RStop(0).R = MRu(ii)
-                                    ConcSCube.RStop(0).Ast = Round(AstQ(ii), 2)
-                                    ConcSCube.RStop(0).N = Round(AuQ(ii), 2)
+                                    ConcSCube.RStop(0).Bar = MRu(ii)
+                                    ConcSCube.RStop(0).SteelArea = Round(AstQ(ii), 2)
+                                    ConcSCube.RStop(0).Position2 = Round(AuQ(ii), 2)
                                     Success = True
                                     AstMin = AstQ(ii)
 
@@ -309,8 +309,8 @@ Partial Module SlabDesign
                             End If
                         Next
 
-                        If (Not Success And design) AndAlso ConcSCube.H < cldb2b Then
-                            ConcSCube.H = ConcSCube.H + cldb1b
+                        If (Not Success And design) AndAlso ConcSCube.Height < cldb2b Then
+                            ConcSCube.Height = ConcSCube.Height + cldb1b
                         Else
                             Exit Do
                         End If

@@ -31,7 +31,7 @@ Partial Friend Module SlabDesign
         Dim gRebarMax As Integer = gRebar.GetUpperBound(BinaryResources.GetInt(1))
         Dim FcforCalc As Double = cMat(RCSection.ConcMatIndex).UnitWeight
         Dim EcRebar As Double = rMat(RCSection.RebarMatIndex).ElasticModulus
-        If RCSection.RStop(BinaryResources.GetInt(1)).R.Name.Substring(BinaryResources.GetInt(1), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 59466) Then
+        If RCSection.RStop(BinaryResources.GetInt(1)).Bar.Name.Substring(BinaryResources.GetInt(1), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 59466) Then
             For b = BinaryResources.GetInt(1) To gRebarMax
                 If gRebar(b).Name.Substring(BinaryResources.GetInt(1), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63351) Then
                     gRebarMax = b - BinaryResources.GetInt(0)
@@ -39,7 +39,7 @@ Partial Friend Module SlabDesign
                 End If
             Next
         End If
-        If RCSection.RStop(BinaryResources.GetInt(1)).R.Name.Substring(BinaryResources.GetInt(1), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63351) Then
+        If RCSection.RStop(BinaryResources.GetInt(1)).Bar.Name.Substring(BinaryResources.GetInt(1), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63351) Then
             For b = BinaryResources.GetInt(1) To gRebarMax
                 If gRebar(b).Name.Substring(BinaryResources.GetInt(1), BinaryResources.GetInt(0)) = TextDecoder.Decode("", 63351) Then
                     gRebarMin = b
@@ -56,14 +56,14 @@ Partial Friend Module SlabDesign
                     Change_Thickness = BinaryResources.GetDouble(8)
                     MinRo = DummySection.FlangeWidth / BinaryResources.GetDouble(95)
                     gRoWa = Sv * gRoWaNeed
-                    EffDepth = (DummySection.Height - BinaryResources.GetDouble(11) * DummySection.RStop(BinaryResources.GetInt(1)).C) * BinaryResources.GetDouble(10)
+                    EffDepth = (DummySection.Height - BinaryResources.GetDouble(11) * DummySection.RStop(BinaryResources.GetInt(1)).CentreCoord) * BinaryResources.GetDouble(10)
                     Barind = -1
                     For bb = thickMIN To thickMAX Step thickStep
                         For b = gRebarMin To gRebarMax
-                            DummySection.RStop(BinaryResources.GetInt(1)).R = gRebar(b)
-                            DummySection.RStop(BinaryResources.GetInt(1)).N = Math.Round(EffDepth / bb, BinaryResources.GetInt(1))
-                            DummySection.RStop(BinaryResources.GetInt(1)).Ast = DummySection.RStop(BinaryResources.GetInt(1)).R.SteelArea * DummySection.RStop(BinaryResources.GetInt(1)).N
-                            DummySection.RSbot(BinaryResources.GetInt(1)).Ast = BinaryResources.GetDouble(8)
+                            DummySection.RStop(BinaryResources.GetInt(1)).Bar = gRebar(b)
+                            DummySection.RStop(BinaryResources.GetInt(1)).Position2 = Math.Round(EffDepth / bb, BinaryResources.GetInt(1))
+                            DummySection.RStop(BinaryResources.GetInt(1)).SteelArea = DummySection.RStop(BinaryResources.GetInt(1)).Bar.SteelArea * DummySection.RStop(BinaryResources.GetInt(1)).Position2
+                            DummySection.RSbot(BinaryResources.GetInt(1)).SteelArea = BinaryResources.GetDouble(8)
 
                             Barind = Barind + BinaryResources.GetInt(0)
                             ReDim Preserve Thickness(Barind)
@@ -72,17 +72,17 @@ Partial Friend Module SlabDesign
                             ReDim Preserve TRebarNumber(Barind)
                             ReDim Preserve TRebar(Barind)
                             ReDim Preserve ThicknessCheck_OK(Barind)
-                            TRebarNumber(Barind) = DummySection.RStop(BinaryResources.GetInt(1)).N
-                            TRebar(Barind) = DummySection.RStop(BinaryResources.GetInt(1)).R
-                            If bb < DummySection.RStop(BinaryResources.GetInt(1)).R.Diameter * BinaryResources.GetDouble(101) Then
+                            TRebarNumber(Barind) = DummySection.RStop(BinaryResources.GetInt(1)).Position2
+                            TRebar(Barind) = DummySection.RStop(BinaryResources.GetInt(1)).Bar
+                            If bb < DummySection.RStop(BinaryResources.GetInt(1)).Bar.Diameter * BinaryResources.GetDouble(101) Then
                                 RebarCheck_OK(Barind) = BinaryResources.GetInt(1) <> 0
                                 GoTo NextOption
                             End If
                             'check Rebar
                             MinReinforcing = Concrete_Amin(BinaryResources.GetInt(1), DummySection)
-                            If DummySection.RStop(BinaryResources.GetInt(1)).Ast < MinReinforcing Then ThicknessCheck_OK(Barind) = BinaryResources.GetInt(0) <> 0
+                            If DummySection.RStop(BinaryResources.GetInt(1)).SteelArea < MinReinforcing Then ThicknessCheck_OK(Barind) = BinaryResources.GetInt(0) <> 0
                             MaxRebar = Concrete_Asmax_Comp(BinaryResources.GetInt(1), DummySection)
-                            If DummySection.RStop(BinaryResources.GetInt(1)).Ast > MaxRebar Then
+                            If DummySection.RStop(BinaryResources.GetInt(1)).SteelArea > MaxRebar Then
                                 RebarCheck_OK(Barind) = BinaryResources.GetInt(1) <> 0
                                 GoTo NextOption
                             End If
@@ -123,7 +123,7 @@ Partial Friend Module SlabDesign
                             Catch ex As Exception
                                 RebarCheck_OK(Barind) = BinaryResources.GetInt(1) <> 0 : Change_Thickness = BinaryResources.GetDouble(314)
                             End Try
-                            Thickness(Barind) = DummySection.RStop(BinaryResources.GetInt(1)).Ast
+                            Thickness(Barind) = DummySection.RStop(BinaryResources.GetInt(1)).SteelArea
                             RebarCheck_DC(Barind) = Change_Thickness
 NextOption:
                         Next
@@ -133,9 +133,9 @@ NextOption:
                     For i = BinaryResources.GetInt(1) To Barind
                         If RebarCheck_OK(i) And RebarCheck_DC(i) <= BinaryResources.GetDouble(9) Then
                             If Thickness(i) < ObjectThicknessFunc Then
-                                DummySection.RStop(BinaryResources.GetInt(1)).R = TRebar(i)
-                                DummySection.RStop(BinaryResources.GetInt(1)).Ast = Math.Round(Thickness(i), BinaryResources.GetInt(2))
-                                DummySection.RStop(BinaryResources.GetInt(1)).N = Math.Round(TRebarNumber(i), BinaryResources.GetInt(2))
+                                DummySection.RStop(BinaryResources.GetInt(1)).Bar = TRebar(i)
+                                DummySection.RStop(BinaryResources.GetInt(1)).SteelArea = Math.Round(Thickness(i), BinaryResources.GetInt(2))
+                                DummySection.RStop(BinaryResources.GetInt(1)).Position2 = Math.Round(TRebarNumber(i), BinaryResources.GetInt(2))
                                 HasChanged = BinaryResources.GetInt(0) <> 0
                                 ObjectThicknessFunc = Thickness(i)
                                 imin = i
@@ -166,14 +166,14 @@ NextOption:
                 Do While True
                     Change_Thickness = W_Slab(DummySection, BinaryResources.GetInt(0), UnitSys, FcforCalc * NewUnitSys.Gravity)
                     gRoWa = Sv * gRoWaNeed
-                    EffDepth = (DummySection.Height - BinaryResources.GetDouble(11) * DummySection.RStop(BinaryResources.GetInt(1)).C) * BinaryResources.GetDouble(10)
+                    EffDepth = (DummySection.Height - BinaryResources.GetDouble(11) * DummySection.RStop(BinaryResources.GetInt(1)).CentreCoord) * BinaryResources.GetDouble(10)
                     Barind = -1
                     For bb = thickMIN To thickMAX Step thickStep
                         For b = gRebarMin To gRebarMax
-                            DummySection.RStop(BinaryResources.GetInt(1)).R = gRebar(b)
-                            DummySection.RStop(BinaryResources.GetInt(1)).N = Math.Round(EffDepth / bb, BinaryResources.GetInt(1))
-                            DummySection.RStop(BinaryResources.GetInt(1)).Ast = DummySection.RStop(BinaryResources.GetInt(1)).R.SteelArea * DummySection.RStop(BinaryResources.GetInt(1)).N
-                            DummySection.RSbot(BinaryResources.GetInt(1)).Ast = BinaryResources.GetDouble(8)
+                            DummySection.RStop(BinaryResources.GetInt(1)).Bar = gRebar(b)
+                            DummySection.RStop(BinaryResources.GetInt(1)).Position2 = Math.Round(EffDepth / bb, BinaryResources.GetInt(1))
+                            DummySection.RStop(BinaryResources.GetInt(1)).SteelArea = DummySection.RStop(BinaryResources.GetInt(1)).Bar.SteelArea * DummySection.RStop(BinaryResources.GetInt(1)).Position2
+                            DummySection.RSbot(BinaryResources.GetInt(1)).SteelArea = BinaryResources.GetDouble(8)
 
                             Barind = Barind + BinaryResources.GetInt(0)
                             ReDim Preserve Thickness(Barind)
@@ -181,17 +181,17 @@ NextOption:
                             ReDim Preserve RebarCheck_DC(Barind)
                             ReDim Preserve TRebarNumber(Barind)
                             ReDim Preserve TRebar(Barind)
-                            TRebarNumber(Barind) = DummySection.RStop(BinaryResources.GetInt(1)).N
-                            TRebar(Barind) = DummySection.RStop(BinaryResources.GetInt(1)).R
+                            TRebarNumber(Barind) = DummySection.RStop(BinaryResources.GetInt(1)).Position2
+                            TRebar(Barind) = DummySection.RStop(BinaryResources.GetInt(1)).Bar
 
                             'check Rebar
                             MinReinforcing = Concrete_Amin(BinaryResources.GetInt(1), DummySection)
-                            If DummySection.RStop(BinaryResources.GetInt(1)).Ast < MinReinforcing Then
+                            If DummySection.RStop(BinaryResources.GetInt(1)).SteelArea < MinReinforcing Then
                                 RebarCheck_OK(Barind) = BinaryResources.GetInt(1) <> 0
                                 GoTo NextRebar
                             End If
                             MaxRebar = Concrete_Asmax_Comp(BinaryResources.GetInt(1), DummySection)
-                            If DummySection.RStop(BinaryResources.GetInt(1)).Ast > MaxRebar Then
+                            If DummySection.RStop(BinaryResources.GetInt(1)).SteelArea > MaxRebar Then
                                 RebarCheck_OK(Barind) = BinaryResources.GetInt(1) <> 0
                                 GoTo NextRebar
                             End If
@@ -226,7 +226,7 @@ NextOption:
                                 RebarCheck_OK(Barind) = BinaryResources.GetInt(1) <> 0
                                 Change_Thickness = BinaryResources.GetDouble(314)
                             End Try
-                            Thickness(Barind) = DummySection.RStop(BinaryResources.GetInt(1)).Ast
+                            Thickness(Barind) = DummySection.RStop(BinaryResources.GetInt(1)).SteelArea
                             RebarCheck_DC(Barind) = Change_Thickness
 NextRebar:
                         Next
@@ -236,9 +236,9 @@ NextRebar:
                     For i = BinaryResources.GetInt(1) To Barind
                         If RebarCheck_OK(i) And RebarCheck_DC(i) <= BinaryResources.GetDouble(9) Then
                             If Thickness(i) < ObjectThicknessFunc Then
-                                DummySection.RStop(BinaryResources.GetInt(1)).R = TRebar(i)
-                                DummySection.RStop(BinaryResources.GetInt(1)).Ast = Math.Round(Thickness(i), BinaryResources.GetInt(2))
-                                DummySection.RStop(BinaryResources.GetInt(1)).N = Math.Round(TRebarNumber(i), BinaryResources.GetInt(2))
+                                DummySection.RStop(BinaryResources.GetInt(1)).Bar = TRebar(i)
+                                DummySection.RStop(BinaryResources.GetInt(1)).SteelArea = Math.Round(Thickness(i), BinaryResources.GetInt(2))
+                                DummySection.RStop(BinaryResources.GetInt(1)).Position2 = Math.Round(TRebarNumber(i), BinaryResources.GetInt(2))
                                 HasChanged = BinaryResources.GetInt(0) <> 0
                                 ObjectThicknessFunc = Thickness(i)
                             End If
@@ -320,14 +320,14 @@ NextRebar:
                 FlangPen.Width = dia
                 distv = RCsection.ShearSpacingHorizontal
                 disth = BinaryResources.GetDouble(17) * RCsection.FlangeWidth - BinaryResources.GetDouble(17) * distv + RCsection.ShearRebar.Diameter / BinaryResources.GetDouble(11)
-                x3 = CInt(XG - (BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RStop(BinaryResources.GetInt(1)).C) * Lengthscale)
-                x2 = CInt(XG + (BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RSbot(BinaryResources.GetInt(1)).C) * Lengthscale)
+                x3 = CInt(XG - (BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RStop(BinaryResources.GetInt(1)).CentreCoord) * Lengthscale)
+                x2 = CInt(XG + (BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RSbot(BinaryResources.GetInt(1)).CentreCoord) * Lengthscale)
                 Do While disth > BinaryResources.GetDouble(392) * RCsection.FlangeWidth
                     yy = CInt(YG + disth * Lengthscale)
-                    dist1 = -(BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RStop(BinaryResources.GetInt(1)).C)
+                    dist1 = -(BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RStop(BinaryResources.GetInt(1)).CentreCoord)
                     dist2 = disth
                     yyy = CInt(YG + disth * Lengthscale)
-                    dist3 = BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RSbot(BinaryResources.GetInt(1)).C
+                    dist3 = BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RSbot(BinaryResources.GetInt(1)).CentreCoord
                     dist4 = disth
                     If Theta <> BinaryResources.GetDouble(8) Then
                         GeometryHelpers.Rotate_Coordinates(dist1, dist2, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), RotationAngle)
@@ -343,32 +343,32 @@ NextRebar:
             End If
         End If
         For i = BinaryResources.GetInt(1) To RCsection.RStop.GetUpperBound(BinaryResources.GetInt(1))
-            If RCsection.RStop(i).N > BinaryResources.GetDouble(8) And RCsection.FlangeWidth > BinaryResources.GetDouble(8) And RCsection.RStop(i).N < BinaryResources.GetDouble(137) Then
-                distv = RCsection.FlangeWidth / RCsection.RStop(i).N
+            If RCsection.RStop(i).Position2 > BinaryResources.GetDouble(8) And RCsection.FlangeWidth > BinaryResources.GetDouble(8) And RCsection.RStop(i).Position2 < BinaryResources.GetDouble(137) Then
+                distv = RCsection.FlangeWidth / RCsection.RStop(i).Position2
                 disth = BinaryResources.GetDouble(17) * RCsection.FlangeWidth - BinaryResources.GetDouble(17) * distv
-                x2 = CInt(XG - (BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RStop(i).C) * Lengthscale)
+                x2 = CInt(XG - (BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RStop(i).CentreCoord) * Lengthscale)
                 Do While disth > BinaryResources.GetDouble(392) * RCsection.FlangeWidth
                     yy = CInt(YG + disth * Lengthscale)
-                    dist1 = -(BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RStop(i).C)
+                    dist1 = -(BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RStop(i).CentreCoord)
                     dist2 = disth
                     If Theta <> BinaryResources.GetDouble(8) Then
                         GeometryHelpers.Rotate_Coordinates(dist1, dist2, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), RotationAngle)
                         x2 = CInt(XG + dist1 * Lengthscale)
                         yy = CInt(YG + dist2 * Lengthscale)
                     End If
-                    Draw_Rebar(g, RCsection.RStop(i).R, x2, yy, Lengthscale, Color.Black)
+                    Draw_Rebar(g, RCsection.RStop(i).Bar, x2, yy, Lengthscale, Color.Black)
                     disth -= distv
                 Loop
             End If
         Next
         For i = BinaryResources.GetInt(1) To RCsection.RSbot.GetUpperBound(BinaryResources.GetInt(1))
-            If RCsection.RSbot(i).N > BinaryResources.GetDouble(8) And RCsection.FlangeWidth > BinaryResources.GetDouble(8) And RCsection.RSbot(i).N < BinaryResources.GetDouble(137) Then
-                distv = RCsection.FlangeWidth / RCsection.RSbot(i).N
+            If RCsection.RSbot(i).Position2 > BinaryResources.GetDouble(8) And RCsection.FlangeWidth > BinaryResources.GetDouble(8) And RCsection.RSbot(i).Position2 < BinaryResources.GetDouble(137) Then
+                distv = RCsection.FlangeWidth / RCsection.RSbot(i).Position2
                 disth = BinaryResources.GetDouble(17) * RCsection.FlangeWidth - BinaryResources.GetDouble(17) * distv
-                x3 = CInt(XG + (BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RSbot(i).C) * Lengthscale)
+                x3 = CInt(XG + (BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RSbot(i).CentreCoord) * Lengthscale)
                 Do While disth > BinaryResources.GetDouble(392) * RCsection.FlangeWidth
                     yy = CInt(YG + disth * Lengthscale)
-                    dist1 = BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RSbot(i).C
+                    dist1 = BinaryResources.GetDouble(17) * RCsection.Height - RCsection.RSbot(i).CentreCoord
                     dist2 = disth
                     If Theta <> BinaryResources.GetDouble(8) Then
                         GeometryHelpers.Rotate_Coordinates(dist1, dist2, BinaryResources.GetDouble(8), BinaryResources.GetDouble(8), RotationAngle)
@@ -376,7 +376,7 @@ NextRebar:
                         yy = CInt(YG + dist2 * Lengthscale)
                     End If
 
-                    Draw_Rebar(g, RCsection.RSbot(i).R, x3, yy, Lengthscale, Color.Black)
+                    Draw_Rebar(g, RCsection.RSbot(i).Bar, x3, yy, Lengthscale, Color.Black)
                     disth -= distv
                 Loop
             End If

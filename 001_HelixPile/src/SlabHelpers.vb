@@ -623,7 +623,7 @@ Module SlabHelpers
                     Dim sIndex As Integer = Suf(SUR_Index).PerimeterIndex
             End Select
 
-            Dim HT As Double = P1.Slabs(SL_Index).H * sx
+            Dim HT As Double = P1.Slabs(SL_Index).Height * sx
 
 
             Dim dsn = DS_Index
@@ -663,7 +663,7 @@ Module SlabHelpers
         Function GetBottomElevation(ByRef S1 As List(Of SurfaceModel.Surface3D), ByRef S3 As SummaryTableBuilder.DesignSection(), ByRef P1 As CountryLookup.ProjectModel) As Double
 
             Dim Elev As Double = GetTopElevation(S1, S3, P1)
-            Dim HT As Double = P1.Slabs(SL_Index).H * P1.GeneralInfo.x
+            Dim HT As Double = P1.Slabs(SL_Index).Height * P1.GeneralInfo.x
 
             Return Elev - HT
 
@@ -711,7 +711,7 @@ Module SlabHelpers
                 If PER_Index >= 0 Then
                     OUT = p1.Perimeters(PER_Index).ReturnArea(p1.Nodes, p1.Connectors, 0)
                 End If
-                OUT *= p1.Slabs(SL_Index).H * p1.GeneralInfo.x
+                OUT *= p1.Slabs(SL_Index).Height * p1.GeneralInfo.x
             Catch
             End Try
             Return OUT

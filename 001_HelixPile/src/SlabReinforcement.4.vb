@@ -286,7 +286,7 @@ Partial Module SlabReinforcement
                 ys(idx) = CInt(ys(idx) + direction * (bar.Points(idx).Z - minZ) * plr * Math.Cos(RotAngle))
             Next idx
 
-            m_dia_X = Math.Max(BinaryResources.GetDouble(11), bar.Rebar.D * BinaryResources.GetDouble(16) * scale / Znode)
+            m_dia_X = Math.Max(BinaryResources.GetDouble(11), bar.Rebar.Diameter * BinaryResources.GetDouble(16) * scale / Znode)
             rebarPen.Width = CSng(m_dia_X)
 
             Dim ia As Integer

@@ -1246,17 +1246,17 @@ Module MOD_SlabStripGenerator
         Public Shared Function GenerateConcreteSectionFromStripSeg(ByRef o As SlabStripSegment, ByRef H As Double, ByRef MyI As ProjectInformation) As ConcreteSection
             Dim j As Integer
             GenerateConcreteSectionFromStripSeg = New ConcreteSection(j)
-            GenerateConcreteSectionFromStripSeg.H = H
+            GenerateConcreteSectionFromStripSeg.Height = H
             GenerateConcreteSectionFromStripSeg.ConcMatIndex = o.ConcMatIndex
             GenerateConcreteSectionFromStripSeg.RebarMatIndex = o.RebarMatIndex
             ' Bf is the strip width in section units. Tw equals Bf, so the section is treated as a
             ' solid rectangle.
-            GenerateConcreteSectionFromStripSeg.Bf = o.Width * MyI.ConvLD
-            GenerateConcreteSectionFromStripSeg.Tw = GenerateConcreteSectionFromStripSeg.Bf
-            GenerateConcreteSectionFromStripSeg.A = GenerateConcreteSectionFromStripSeg.Bf * GenerateConcreteSectionFromStripSeg.H
-            GenerateConcreteSectionFromStripSeg.Ixx = RectIxx(GenerateConcreteSectionFromStripSeg.Bf, GenerateConcreteSectionFromStripSeg.H)
+            GenerateConcreteSectionFromStripSeg.FlangeWidth = o.Width * MyI.ConvLD
+            GenerateConcreteSectionFromStripSeg.WebThickness = GenerateConcreteSectionFromStripSeg.FlangeWidth
+            GenerateConcreteSectionFromStripSeg.Area = GenerateConcreteSectionFromStripSeg.FlangeWidth * GenerateConcreteSectionFromStripSeg.Height
+            GenerateConcreteSectionFromStripSeg.MomentOfInertiaX = RectIxx(GenerateConcreteSectionFromStripSeg.FlangeWidth, GenerateConcreteSectionFromStripSeg.Height)
             ' Iyy is RectIxx with the two arguments swapped.
-            GenerateConcreteSectionFromStripSeg.Iyy = RectIxx(GenerateConcreteSectionFromStripSeg.H, GenerateConcreteSectionFromStripSeg.Bf)
+            GenerateConcreteSectionFromStripSeg.InertiaY = RectIxx(GenerateConcreteSectionFromStripSeg.Height, GenerateConcreteSectionFromStripSeg.FlangeWidth)
             GenerateConcreteSectionFromStripSeg.Type = eConcreteSectionType.Rectangular
             Dim jmax As Integer
 
@@ -1270,7 +1270,7 @@ Module MOD_SlabStripGenerator
                     RR = o.RTOP(j).clone
                     ' N is rebuilt from the section width and spacing, at least 1. Example: Bf
                     ' 1200 with spacing 150 gives 8.
-                    RR.N = Math.Max((GenerateConcreteSectionFromStripSeg.Bf / RR.Space), 1.0)
+                    RR.N = Math.Max((GenerateConcreteSectionFromStripSeg.FlangeWidth / RR.Space), 1.0)
                     GenerateConcreteSectionFromStripSeg.RStop(j) = RR.clone
 
 
@@ -1284,7 +1284,7 @@ Module MOD_SlabStripGenerator
                     GenerateConcreteSectionFromStripSeg.RSbot(j) = New ReinforcementSet
                     Dim RR As ReinforcementSet
                     RR = o.RBOT(j).clone
-                    RR.N = Math.Max((GenerateConcreteSectionFromStripSeg.Bf / RR.Space), 1.0)
+                    RR.N = Math.Max((GenerateConcreteSectionFromStripSeg.FlangeWidth / RR.Space), 1.0)
                     GenerateConcreteSectionFromStripSeg.RSbot(j) = RR.clone
 
                 Next
@@ -1329,10 +1329,10 @@ Module MOD_SlabStripGenerator
 
             Dim CRS1 As New MOD_RCsolver_Calculations.RCsolver
 
-            CSB.Fc = Concrete(CSB.ConcMatIndex).Fc
-            CSB.Fy = RebarSteel(CSB.RebarMatIndex).Fb
+            CSB.ConcreteStrength = Concrete(CSB.ConcMatIndex).Fc
+            CSB.SteelYieldStrength = RebarSteel(CSB.RebarMatIndex).Fb
             CSB.Pass_Fcd_Fyd(CC)
-            CSB.E = Concrete(CSB.ConcMatIndex).E
+            CSB.ElasticModulus = Concrete(CSB.ConcMatIndex).E
             Dim CL As New MOD_ConcreteDetailSection.ConcreteDetailedSection
             Dim MbotEnv As Double
             Dim MtopEnv As Double
@@ -1845,7 +1845,7 @@ Module MOD_SlabStripGenerator
                     PassBotRebar = Redesign_SlabStrip(vps(iCriticalB), F, MyResult, MyC, ConcreteCodeIndex, DS, False, True, addDescribe & " max bottom moment ", TreatAsSlab, MinSpacing, MaxSpacing)
                 End If
                 If PassTopRebar = True Then
-                    MyResult = MyResult & "Top reinforcement optimized " & addDescribe & vps(iCriticalT).Strips(0).RTOP(0).R.Name
+                    MyResult = MyResult & "Top reinforcement optimized " & addDescribe & vps(iCriticalT).Strips(0).RTOP(0).Bar.Name
                     For i = 0 To vps.Count - 1
                         If i <> iCriticalT Then
                             For Each e In vps(i).Strips
@@ -1861,7 +1861,7 @@ Module MOD_SlabStripGenerator
                     Next
                 End If
                 If PassBotRebar = True Then
-                    MyResult = MyResult & "Bottom reinforcement optimized " & addDescribe & vps(iCriticalB).Strips(0).RBOT(0).R.Name
+                    MyResult = MyResult & "Bottom reinforcement optimized " & addDescribe & vps(iCriticalB).Strips(0).RBOT(0).Bar.Name
 
                     For i = 0 To vps.Count - 1
                         If i <> iCriticalB Then

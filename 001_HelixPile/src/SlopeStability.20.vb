@@ -89,19 +89,19 @@ Partial Module SlopeStability
                 If Not wa.UsePlainConcrete Then
                     If Not FootingLoadFactors.IsEnabled Then log &= TextDecoder.Decode("", 58553)
                     Emat1 = Math.Round(wa.Econc, BinaryResources.GetInt(2)) & strE
-                    Emat2 = Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).Ixx, BinaryResources.GetInt(2)) & strI
-                    Es = wa.Econc * wa.Diaphragm(BinaryResources.GetInt(1)).Ixx * h2
+                    Emat2 = Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX, BinaryResources.GetInt(2)) & strI
+                    Es = wa.Econc * wa.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX * h2
                 Else
                     If Not FootingLoadFactors.IsEnabled Then log &= TextDecoder.Decode("", 60487)
                     Emat1 = Math.Round(wa.Econc, BinaryResources.GetInt(2)) & strE
-                    Es = wa.Econc * wa.Diaphragm(BinaryResources.GetInt(1)).Ixx * h2
+                    Es = wa.Econc * wa.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX * h2
                 End If
 
                 If wa.UsePileOffset And wa.PileOffsetRigidBehavior Then
-                    Inspacing2 = wa.PileOffsetStiffnessFactor / BinaryResources.GetDouble(88) * wa.Diaphragm(BinaryResources.GetInt(1)).A * wa.Econc * h2 * (wa.PileOffset * Inspacing / BinaryResources.GetDouble(11)) ^ BinaryResources.GetDouble(11)
+                    Inspacing2 = wa.PileOffsetStiffnessFactor / BinaryResources.GetDouble(88) * wa.Diaphragm(BinaryResources.GetInt(1)).Area * wa.Econc * h2 * (wa.PileOffset * Inspacing / BinaryResources.GetDouble(11)) ^ BinaryResources.GetDouble(11)
                     If Not FootingLoadFactors.IsEnabled Then
                         log &= TextDecoder.Decode("", 59520) & Math.Round(Inspacing2, BinaryResources.GetInt(15)) & TextDecoder.Decode("", 59819)
-                        log &= TextDecoder.Decode("", 58465) & wa.PileOffsetStiffnessFactor & TextDecoder.Decode("", 57790) & Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).A, BinaryResources.GetInt(16)) & TextDecoder.Decode("", 61651) & r.Texture & TextDecoder.Decode("", 60122) & Math.Round(wa.PileOffset, BinaryResources.GetInt(16)) & TextDecoder.Decode("", 61651) & r.Panel & TextDecoder.Decode("", 58464) & Inspacing & TextDecoder.Decode("", 57581) & wa.Econc & TextDecoder.Decode("", 58464) & h2 & TextDecoder.Decode("", 61354) & Math.Round(Inspacing2, BinaryResources.GetInt(15)) & TextDecoder.Decode("", 59819)
+                        log &= TextDecoder.Decode("", 58465) & wa.PileOffsetStiffnessFactor & TextDecoder.Decode("", 57790) & Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).Area, BinaryResources.GetInt(16)) & TextDecoder.Decode("", 61651) & r.Texture & TextDecoder.Decode("", 60122) & Math.Round(wa.PileOffset, BinaryResources.GetInt(16)) & TextDecoder.Decode("", 61651) & r.Panel & TextDecoder.Decode("", 58464) & Inspacing & TextDecoder.Decode("", 57581) & wa.Econc & TextDecoder.Decode("", 58464) & h2 & TextDecoder.Decode("", 61354) & Math.Round(Inspacing2, BinaryResources.GetInt(15)) & TextDecoder.Decode("", 59819)
                     End If
                     Es += Inspacing2
                     Emat2 = CStr(Math.Round(Es / (wa.Econc * h2), BinaryResources.GetInt(19)))
@@ -168,13 +168,13 @@ Partial Module SlopeStability
                 If Not wa.UsePlainConcrete Then
                     If Not FootingLoadFactors.IsEnabled Then log &= TextDecoder.Decode("", 58553)
                     Emat1 = Math.Round(wa.Econc, BinaryResources.GetInt(2)) & strE
-                    Emat2 = Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).Ixx, BinaryResources.GetInt(2)) & strI
-                    Es = wa.Econc * wa.Diaphragm(BinaryResources.GetInt(1)).Ixx * h2
+                    Emat2 = Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX, BinaryResources.GetInt(2)) & strI
+                    Es = wa.Econc * wa.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX * h2
                 Else
                     If Not FootingLoadFactors.IsEnabled Then log &= TextDecoder.Decode("", 60487)
                     Emat1 = Math.Round(wa.Econc, BinaryResources.GetInt(2)) & strE
-                    Emat2 = Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).Ixx, BinaryResources.GetInt(2)) & strI
-                    Es = wa.Econc * wa.Diaphragm(BinaryResources.GetInt(1)).Ixx * h2
+                    Emat2 = Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX, BinaryResources.GetInt(2)) & strI
+                    Es = wa.Econc * wa.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX * h2
                 End If
             End If
 
@@ -186,7 +186,7 @@ Partial Module SlopeStability
                 End If
                 Dim Econc1 As Double = gi.Concrete(ConcIndex).E
                 'just add the stiffness of the secondary pile
-                Dim Istiff As Double = BinaryResources.GetDouble(2) * Econc1 * BinaryResources.GetDouble(10) * (wa.SecondaryPile.H ^ BinaryResources.GetDouble(15) / BinaryResources.GetDouble(244)) * h2
+                Dim Istiff As Double = BinaryResources.GetDouble(2) * Econc1 * BinaryResources.GetDouble(10) * (wa.SecondaryPile.Height ^ BinaryResources.GetDouble(15) / BinaryResources.GetDouble(244)) * h2
                 If wa.Secant_MultipleEmptyPiles Then
                     If Not FootingLoadFactors.IsEnabled Then log &= TextDecoder.Decode("", 62792) & wa.Secant_NemptyPiles & TextDecoder.Decode("", 59191)
                     Istiff *= wa.Secant_NemptyPiles
@@ -257,20 +257,20 @@ Partial Module SlopeStability
                 If Not wa.UsePlainConcrete Then
                     If Not FootingLoadFactors.IsEnabled Then log &= TextDecoder.Decode("", 58553)
                     Emat1 = Math.Round(wa.Econc, BinaryResources.GetInt(2)) & strE
-                    Emat2 = Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).Ixx, BinaryResources.GetInt(2)) & strI
-                    Es = wa.Econc * wa.Diaphragm(BinaryResources.GetInt(1)).Ixx * h2
+                    Emat2 = Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX, BinaryResources.GetInt(2)) & strI
+                    Es = wa.Econc * wa.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX * h2
                 Else
                     If Not FootingLoadFactors.IsEnabled Then log &= TextDecoder.Decode("", 60487)
                     Emat1 = Math.Round(wa.Econc, BinaryResources.GetInt(2)) & strE
-                    Emat2 = Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).Ixx, BinaryResources.GetInt(2)) & strI
-                    Es = wa.Econc * wa.Diaphragm(BinaryResources.GetInt(1)).Ixx * h2
+                    Emat2 = Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX, BinaryResources.GetInt(2)) & strI
+                    Es = wa.Econc * wa.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX * h2
                 End If
 
                 If wa.UsePileOffset And wa.PileOffsetRigidBehavior Then
-                    Inspacing2 = wa.PileOffsetStiffnessFactor / BinaryResources.GetDouble(88) * wa.Diaphragm(BinaryResources.GetInt(1)).A * wa.Econc * h2 * (wa.PileOffset * Inspacing / BinaryResources.GetDouble(11)) ^ BinaryResources.GetDouble(11)
+                    Inspacing2 = wa.PileOffsetStiffnessFactor / BinaryResources.GetDouble(88) * wa.Diaphragm(BinaryResources.GetInt(1)).Area * wa.Econc * h2 * (wa.PileOffset * Inspacing / BinaryResources.GetDouble(11)) ^ BinaryResources.GetDouble(11)
                     If Not FootingLoadFactors.IsEnabled Then
                         log &= TextDecoder.Decode("", 59520) & Math.Round(Inspacing2, BinaryResources.GetInt(15)) & TextDecoder.Decode("", 59819)
-                        log &= TextDecoder.Decode("", 58465) & wa.PileOffsetStiffnessFactor & TextDecoder.Decode("", 57790) & Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).A, BinaryResources.GetInt(16)) & TextDecoder.Decode("", 61651) & r.Texture & TextDecoder.Decode("", 60122) & Math.Round(wa.PileOffset, BinaryResources.GetInt(16)) & TextDecoder.Decode("", 61651) & r.Panel & TextDecoder.Decode("", 58464) & Inspacing & TextDecoder.Decode("", 57581) & wa.Econc & TextDecoder.Decode("", 58464) & h2 & TextDecoder.Decode("", 61354) & Math.Round(Inspacing2, BinaryResources.GetInt(15)) & TextDecoder.Decode("", 59819)
+                        log &= TextDecoder.Decode("", 58465) & wa.PileOffsetStiffnessFactor & TextDecoder.Decode("", 57790) & Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).Area, BinaryResources.GetInt(16)) & TextDecoder.Decode("", 61651) & r.Texture & TextDecoder.Decode("", 60122) & Math.Round(wa.PileOffset, BinaryResources.GetInt(16)) & TextDecoder.Decode("", 61651) & r.Panel & TextDecoder.Decode("", 58464) & Inspacing & TextDecoder.Decode("", 57581) & wa.Econc & TextDecoder.Decode("", 58464) & h2 & TextDecoder.Decode("", 61354) & Math.Round(Inspacing2, BinaryResources.GetInt(15)) & TextDecoder.Decode("", 59819)
                     End If
                     Es += Inspacing2
                     Emat2 = CStr(Math.Round(Es / (wa.Econc * h2), BinaryResources.GetInt(19)))
@@ -279,8 +279,8 @@ Partial Module SlopeStability
         ElseIf wa.WallType = 4 Then
             If Not FootingLoadFactors.IsEnabled Then log = TextDecoder.Decode("", 62614)
             Emat1 = Math.Round(wa.Econc, BinaryResources.GetInt(2)) & strE
-            Emat2 = Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).Ixx, BinaryResources.GetInt(2)) & strI
-            Es = wa.Diaphragm(BinaryResources.GetInt(1)).Ixx * wa.Econc * h2
+            Emat2 = Math.Round(wa.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX, BinaryResources.GetInt(2)) & strI
+            Es = wa.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX * wa.Econc * h2
         ElseIf wa.WallType = 5 Then
             If Not FootingLoadFactors.IsEnabled Then
                 log = TextDecoder.Decode("", 60106)
@@ -289,10 +289,10 @@ Partial Module SlopeStability
             Emat1 = Math.Round(wa.Esteel, BinaryResources.GetInt(2)) & strE
             Emat2 = Math.Round(wa.Beam.Ixx, BinaryResources.GetInt(2)) & strI
             If wa.UseDoubleChannel Then Emat2 = CStr(CDbl(Emat2) * BinaryResources.GetDouble(11))
-            wa.Diaphragm(BinaryResources.GetInt(1)).H = wa.Width * r.Scale
-            wa.Diaphragm(BinaryResources.GetInt(1)).Bf = wa.S * r.Scale
-            wa.Diaphragm(BinaryResources.GetInt(1)).A = wa.Diaphragm(BinaryResources.GetInt(1)).H * wa.Diaphragm(BinaryResources.GetInt(1)).Bf
-            Es = h2 * (wa.Beam.Ixx * wa.Esteel + wa.ConcreteEffectI / BinaryResources.GetDouble(88) * (wa.Diaphragm(BinaryResources.GetInt(1)).Bf * wa.Diaphragm(BinaryResources.GetInt(1)).H ^ BinaryResources.GetDouble(43) / BinaryResources.GetDouble(95)) * wa.Econc)
+            wa.Diaphragm(BinaryResources.GetInt(1)).Height = wa.Width * r.Scale
+            wa.Diaphragm(BinaryResources.GetInt(1)).FlangeWidth = wa.S * r.Scale
+            wa.Diaphragm(BinaryResources.GetInt(1)).Area = wa.Diaphragm(BinaryResources.GetInt(1)).Height * wa.Diaphragm(BinaryResources.GetInt(1)).FlangeWidth
+            Es = h2 * (wa.Beam.Ixx * wa.Esteel + wa.ConcreteEffectI / BinaryResources.GetDouble(88) * (wa.Diaphragm(BinaryResources.GetInt(1)).FlangeWidth * wa.Diaphragm(BinaryResources.GetInt(1)).Height ^ BinaryResources.GetDouble(43) / BinaryResources.GetDouble(95)) * wa.Econc)
         ElseIf wa.WallType = 8 Then
             If Not FootingLoadFactors.IsEnabled Then log = TextDecoder.Decode("", 62502)
             Emat1 = Math.Round(wa.Esteel, BinaryResources.GetInt(2)) & strE
@@ -302,7 +302,7 @@ Partial Module SlopeStability
                 Es = wa.CombinedSheet.Ixx * wa.Esteel * wa.S * h2
                 If wa.WallTypeClassIndex = BinaryResources.GetInt(173) Then
                     If Not FootingLoadFactors.IsEnabled Then log &= TextDecoder.Decode("", 61199) & wa.ConcreteEffectI & TextDecoder.Decode("", 57780)
-                    Es += wa.Diaphragm(BinaryResources.GetInt(1)).H ^ BinaryResources.GetDouble(15) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(244) * wa.Econc / wa.Esteel * wa.ConcreteEffectI / BinaryResources.GetDouble(88) * h2
+                    Es += wa.Diaphragm(BinaryResources.GetInt(1)).Height ^ BinaryResources.GetDouble(15) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(244) * wa.Econc / wa.Esteel * wa.ConcreteEffectI / BinaryResources.GetDouble(88) * h2
                 End If
             Else
                 If Not FootingLoadFactors.IsEnabled Then log &= TextDecoder.Decode("", 59484)
@@ -315,7 +315,7 @@ Partial Module SlopeStability
                 Es = wa.Beam.Ixx * BF * wa.Esteel * h2
                 If wa.WallTypeClassIndex = BinaryResources.GetInt(173) Then
                     If Not FootingLoadFactors.IsEnabled Then log &= TextDecoder.Decode("", 61199) & wa.ConcreteEffectI & TextDecoder.Decode("", 57780)
-                    Es += wa.Diaphragm(BinaryResources.GetInt(1)).H ^ BinaryResources.GetDouble(15) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(244) * wa.Econc / wa.Esteel * wa.ConcreteEffectI / BinaryResources.GetDouble(88) * h2
+                    Es += wa.Diaphragm(BinaryResources.GetInt(1)).Height ^ BinaryResources.GetDouble(15) * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(244) * wa.Econc / wa.Esteel * wa.ConcreteEffectI / BinaryResources.GetDouble(88) * h2
                 End If
             End If
         ElseIf wa.WallType = 9 Then

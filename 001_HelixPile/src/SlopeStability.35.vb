@@ -238,7 +238,7 @@ Partial Module SlopeStability
                 End If
                 Es = currentWall.Econc
             Case 4
-                ReturnEffectiveWallAxisymThick = currentWall.Diaphragm(0).H * clsTXT.Span
+                ReturnEffectiveWallAxisymThick = currentWall.Diaphragm(0).Height * clsTXT.Span
                 txt = "" & Round(ReturnEffectiveWallAxisymThick, 5) & clsTXT.Panel
                 Es = currentWall.Econc
             Case 5

@@ -94,12 +94,12 @@ Partial Module SlopeStability2
         End If
         s1 += vbCrLf
         If SLOPE.UseCustomSoilCode Then
-            s2 = "Soil Code: " & SoilCodeDefaults.Columns(SLOPE.SoilCode_Index).Name & ", " & SoilCodeDefaults.Columns(SLOPE.SoilCode_Index).S(SLOPE.SoilCode_Case).Name
+            s2 = "Soil Code: " & SoilCodeDefaults.Columns(SLOPE.SoilCode_Index).Name & ", " & SoilCodeDefaults.Columns(SLOPE.SoilCode_Index).Cases(SLOPE.SoilCode_Case).Name
             If PI.SoilNails.Count <> 0 Then
                 If SLOPE.IsNailLayoutFixed Then
-                    s2 = s2 & " Fsn: " & SoilCodeDefaults.Columns(SLOPE.SoilCode_Index).S(SLOPE.SoilCode_Case).F_QskinNailsTests
+                    s2 = s2 & " Fsn: " & SoilCodeDefaults.Columns(SLOPE.SoilCode_Index).Cases(SLOPE.SoilCode_Case).F_QskinNailsTests
                 Else
-                    s2 = "Psn: " & SoilCodeDefaults.Columns(SLOPE.SoilCode_Index).S(SLOPE.SoilCode_Case).F_QskinNails
+                    s2 = "Psn: " & SoilCodeDefaults.Columns(SLOPE.SoilCode_Index).Cases(SLOPE.SoilCode_Case).F_QskinNails
                 End If
             End If
             s1 = s1 & s2 & vbCrLf
@@ -112,9 +112,9 @@ Partial Module SlopeStability2
             s1 = s1 & s2 & vbCrLf
         ElseIf PI.Walls(1).Stages(CurStage).SoilCode_Use Then
             If SLOPE.IsNailLayoutFixed Then
-                s2 = "Soil Code: " & SoilCodeDefaults.Columns(PI.Walls(1).Stages(CurStage).SoilCode_Index).S(PI.Walls(1).Stages(CurStage).SoilCode_Case).F_QskinNailsTests
+                s2 = "Soil Code: " & SoilCodeDefaults.Columns(PI.Walls(1).Stages(CurStage).SoilCode_Index).Cases(PI.Walls(1).Stages(CurStage).SoilCode_Case).F_QskinNailsTests
             Else
-                s2 = "Soil Code: " & SoilCodeDefaults.Columns(PI.Walls(1).Stages(CurStage).SoilCode_Index).S(PI.Walls(1).Stages(CurStage).SoilCode_Case).F_QskinNails
+                s2 = "Soil Code: " & SoilCodeDefaults.Columns(PI.Walls(1).Stages(CurStage).SoilCode_Index).Cases(PI.Walls(1).Stages(CurStage).SoilCode_Case).F_QskinNails
             End If
             s1 = s1 & s2 & vbCrLf
         End If
@@ -183,13 +183,13 @@ Partial Module SlopeStability2
         SoilCodeDefaults.Set_SoilCodeCase(CC, 9, True)
 
         If C.Walls(1).Stages(1).UseMultipleCodes Then
-            CC = SoilCodeDefaults.ColumnList(i).S(1).Clone
+            CC = SoilCodeDefaults.ColumnList(i).Cases(1).Clone
             UseSelectedCodeCase = False
         ElseIf SLOPE.UseCustomSoilCode Then
-            CC = SoilCodeDefaults.Columns(SLOPE.SoilCode_Index).S(SLOPE.SoilCode_Case).Clone
+            CC = SoilCodeDefaults.Columns(SLOPE.SoilCode_Index).Cases(SLOPE.SoilCode_Case).Clone
             UseSelectedCodeCase = False
         ElseIf C.Walls(1).Stages(CurStage).SoilCode_Use Then
-            CC = SoilCodeDefaults.Columns(C.Walls(1).Stages(CurStage).SoilCode_Index).S(C.Walls(1).Stages(CurStage).SoilCode_Case)
+            CC = SoilCodeDefaults.Columns(C.Walls(1).Stages(CurStage).SoilCode_Index).Cases(C.Walls(1).Stages(CurStage).SoilCode_Case)
             UseSelectedCodeCase = False
         End If
 

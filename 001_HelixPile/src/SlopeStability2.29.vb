@@ -415,7 +415,7 @@ NextStepNext:
                 ' The factor comes from wall 0, stage 0 whatever stage is passed. With effective
                 ' stresses and neither a single soil code nor multiple codes in use, it stays 1.
                 If section.Walls(0).Stages(0).SoilCode_Use And section.Walls(0).Stages(0).UseMultipleCodes = False Then
-                    factor = SoilCodeDefaults.Columns(section.Walls(0).Stages(0).SoilCode_Index).S(section.Walls(0).Stages(0).SoilCode_Case).F_Slope
+                    factor = SoilCodeDefaults.Columns(section.Walls(0).Stages(0).SoilCode_Index).Cases(section.Walls(0).Stages(0).SoilCode_Case).F_Slope
                 ElseIf section.Walls(0).Stages(0).UseMultipleCodes Then
                     factor = codeSet.Cases(0).F_Slope
                 End If

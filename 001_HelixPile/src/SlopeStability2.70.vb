@@ -377,7 +377,7 @@ Partial Friend Module SlopeStability2
             If ConnectToFacing = True And FacingIndex >= 0 AndAlso DataWindow.Nails Is Nothing = False Then
                 Dim currentFacing As NailFacing = DataWindow.Nails(FacingIndex)
                 Dim soilLayer = ModuleSelection.Slabs(currentFacing.SlabIndex)
-                Dim mildSteelEffectiveAbove As Double = (soilLayer.H - soilLayer.RSbot(0).C) * ModuleSelection.GeneralInfo.x
+                Dim mildSteelEffectiveAbove As Double = (soilLayer.Height - soilLayer.RSbot(0).CentreCoord) * ModuleSelection.GeneralInfo.x
 
                 Select Case PlatePositionOption
                     Case 0

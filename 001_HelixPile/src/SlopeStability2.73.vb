@@ -37,8 +37,8 @@ Partial Module SlopeStability2
         Public Sub GenerateReinforcementLines(ByRef Project As CountryLookup.ProjectModel)
 
             Dim Tmp As Double
-            Tmp = (Project.Slabs(Me.SlabIndex).Height - Project.Slabs(Me.SlabIndex).RStop(0).C) * Project.GeneralInfo.Span
-            Dim Tmp2 As Double = Project.Slabs(Me.SlabIndex).RSbot(0).C * Project.GeneralInfo.Span
+            Tmp = (Project.Slabs(Me.SlabIndex).Height - Project.Slabs(Me.SlabIndex).RStop(0).CentreCoord) * Project.GeneralInfo.Span
+            Dim Tmp2 As Double = Project.Slabs(Me.SlabIndex).RSbot(0).CentreCoord * Project.GeneralInfo.Span
 
 
             If Me.ReferenceRight Then

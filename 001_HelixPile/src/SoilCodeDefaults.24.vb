@@ -62,16 +62,16 @@ Partial Friend Module SoilCodeDefaults
                     ReDim Preserve TableCoord(MaxCols - 1, cnt + AddHEadRows)
                     TableCoord(0, cnt + AddHEadRows) = I
                     TableCoord(1, cnt + AddHEadRows) = Se(I).Name
-                    TableCoord(2, cnt + AddHEadRows) = Se(I).S(0).Name
-                    TableCoord(3, cnt + AddHEadRows) = Se(I).S(0).F_Fr
-                    TableCoord(4, cnt + AddHEadRows) = Se(I).S(0).F_C
-                    TableCoord(5, cnt + AddHEadRows) = Se(I).S(0).F_Su
-                    TableCoord(6, cnt + AddHEadRows) = Se(I).S(0).F_EQ
-                    TableCoord(7, cnt + AddHEadRows) = Se(I).S(0).F_LP
-                    TableCoord(8, cnt + AddHEadRows) = Se(I).S(0).F_LV
-                    TableCoord(9, cnt + AddHEadRows) = Se(I).S(0).F_Wall
-                    TableCoord(10, cnt + AddHEadRows) = Se(I).S(0).F_ANCH_P
-                    TableCoord(11, cnt + AddHEadRows) = Se(I).S(0).F_ANCH_T
+                    TableCoord(2, cnt + AddHEadRows) = Se(I).Cases(0).Name
+                    TableCoord(3, cnt + AddHEadRows) = Se(I).Cases(0).F_Fr
+                    TableCoord(4, cnt + AddHEadRows) = Se(I).Cases(0).F_C
+                    TableCoord(5, cnt + AddHEadRows) = Se(I).Cases(0).F_Su
+                    TableCoord(6, cnt + AddHEadRows) = Se(I).Cases(0).F_EQ
+                    TableCoord(7, cnt + AddHEadRows) = Se(I).Cases(0).F_LP
+                    TableCoord(8, cnt + AddHEadRows) = Se(I).Cases(0).F_LV
+                    TableCoord(9, cnt + AddHEadRows) = Se(I).Cases(0).F_Wall
+                    TableCoord(10, cnt + AddHEadRows) = Se(I).Cases(0).F_ANCH_P
+                    TableCoord(11, cnt + AddHEadRows) = Se(I).Cases(0).F_ANCH_T
                 End If
             Next I
             Try
@@ -87,114 +87,114 @@ Partial Friend Module SoilCodeDefaults
         L_total = Se.Count - 1
         SoilCodesToString = SoilCodesToString & L_total & ListSeparator
         For I = 0 To L_total
-            H_total = Se(I).S.Count - 1
+            H_total = Se(I).Cases.Count - 1
             SoilCodesToString = SoilCodesToString & Se(I).Name & sp & H_total & ListSeparator
             For L = 0 To H_total
-                SoilCodesToString = SoilCodesToString & Se(I).S(L).Name & sp &
-                                Se(I).S(L).F_ANCH_P & sp &
-                                Se(I).S(L).F_ANCH_T & sp &
-                                Se(I).S(L).F_C & sp &
-                                Se(I).S(L).F_EQ & sp &
-                                Se(I).S(L).F_Fr & sp &
-                                Se(I).S(L).F_LP & sp &
-                                Se(I).S(L).F_LV & sp
+                SoilCodesToString = SoilCodesToString & Se(I).Cases(L).Name & sp &
+                                Se(I).Cases(L).F_ANCH_P & sp &
+                                Se(I).Cases(L).F_ANCH_T & sp &
+                                Se(I).Cases(L).F_C & sp &
+                                Se(I).Cases(L).F_EQ & sp &
+                                Se(I).Cases(L).F_Fr & sp &
+                                Se(I).Cases(L).F_LP & sp &
+                                Se(I).Cases(L).F_LV & sp
 
                 If Versio < 4186 Then
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).F_Su & sp &
-                                    Se(I).S(L).F_Wall & ListSeparator
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).F_Su & sp &
+                                    Se(I).Cases(L).F_Wall & ListSeparator
                 Else
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).F_Su & sp &
-                                Se(I).S(L).F_gDSTAB & sp &
-                                Se(I).S(L).F_gSTAB & sp &
-                                Se(I).S(L).F_RES & sp &
-                                Se(I).S(L).F_Wall & ListSeparator
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).F_Su & sp &
+                                Se(I).Cases(L).F_gDSTAB & sp &
+                                Se(I).Cases(L).F_gSTAB & sp &
+                                Se(I).Cases(L).F_RES & sp &
+                                Se(I).Cases(L).F_Wall & ListSeparator
                 End If
 
                 If Versio >= 4187 Then
                     SoilCodesToString = SoilCodesToString &
-                            Se(I).S(L).F_DriveEarth & sp &
-                            Se(I).S(L).F_HYDgDST & sp &
-                            Se(I).S(L).F_HYDgSTAB & sp &
-                            Se(I).S(L).F_WaterDR & sp &
-                            Se(I).S(L).F_WaterRES & ListSeparator
+                            Se(I).Cases(L).F_DriveEarth & sp &
+                            Se(I).Cases(L).F_HYDgDST & sp &
+                            Se(I).Cases(L).F_HYDgSTAB & sp &
+                            Se(I).Cases(L).F_WaterDR & sp &
+                            Se(I).Cases(L).F_WaterRES & ListSeparator
                 End If
 
                 If Versio >= 4188 Then
                     SoilCodesToString = SoilCodesToString &
-                                    Se(I).S(L).F_LPfavor & sp &
-                                    Se(I).S(L).F_LVfavor & ListSeparator
+                                    Se(I).Cases(L).F_LPfavor & sp &
+                                    Se(I).Cases(L).F_LVfavor & ListSeparator
                 End If
 
                 If Versio >= 4189 Then
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).UseWallFS & ListSeparator
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).UseWallFS & ListSeparator
                 End If
 
                 If Versio >= 4138 Then
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).AllowFSgeoUSER & ListSeparator
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).AllowFSgeoUSER & ListSeparator
                 End If
 
                 If Versio >= 4190 Then
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).IsService & ListSeparator
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).IsService & ListSeparator
                 End If
 
                 If Versio >= 4191 Then
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).F_Qskin & ListSeparator
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).F_Qskin & ListSeparator
                 End If
 
                 If Versio >= 3231 Then
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).F_Bearing & sp &
-                       Se(I).S(L).F_Sliding & sp &
-                       Se(I).S(L).F_Slope & ListSeparator
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).F_Bearing & sp &
+                       Se(I).Cases(L).F_Sliding & sp &
+                       Se(I).Cases(L).F_Slope & ListSeparator
                 End If
 
 
                 If Versio >= 214 Then
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).F_QskinNails & ListSeparator
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).F_QskinNails & ListSeparator
                 End If
 
                 If Versio >= 4192 Then
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).F_PL & sp &
-                      Se(I).S(L).F_EksB & sp &
-                       Se(I).S(L).F_FrNailM & sp
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).F_PL & sp &
+                      Se(I).Cases(L).F_EksB & sp &
+                       Se(I).Cases(L).F_FrNailM & sp
 
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).F_CnailM & sp &
-                      Se(I).S(L).F_SuNailM & ListSeparator
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).F_CnailM & sp &
+                      Se(I).Cases(L).F_SuNailM & ListSeparator
                 End If
 
 
                 If Versio >= 4193 Then
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).UseFS_STR_Nails & sp &
-                      Se(I).S(L).FS_STR_NAILS & ListSeparator
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).UseFS_STR_Nails & sp &
+                      Se(I).Cases(L).FS_STR_NAILS & ListSeparator
                 End If
 
                 If Versio >= 4194 Then
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).UseCustomFS_DriveActive & sp &
-                   Se(I).S(L).UseCustomFS_DriveAtRest & sp &
-                   Se(I).S(L).FS_DriveActive & sp &
-                   Se(I).S(L).FS_DriveAtRest & ListSeparator
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).UseCustomFS_DriveActive & sp &
+                   Se(I).Cases(L).UseCustomFS_DriveAtRest & sp &
+                   Se(I).Cases(L).FS_DriveActive & sp &
+                   Se(I).Cases(L).FS_DriveAtRest & ListSeparator
                 End If
 
 
                 If Versio >= 4195 Then
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).DivideRatEnd & sp &
-                   Se(I).S(L).UseFS_STR_SoinNailFacing & sp &
-                   Se(I).S(L).FS_STR_SoilNailFacing & sp &
-                   Se(I).S(L).FS_STR_SoilNailFacingPermanent & sp &
-                   Se(I).S(L).UseSoilReinf_FS & sp &
-                   Se(I).S(L).FS_SteelStrip_Static & sp &
-                   Se(I).S(L).FS_SteelStrip_Eq & sp &
-                   Se(I).S(L).FS_SteelGrid_Static & sp &
-                   Se(I).S(L).FS_SteelGrid_Eq & sp &
-                   Se(I).S(L).FS_Geosynthetics_Static & sp &
-                   Se(I).S(L).FS_Geosynthetics_Eq & ListSeparator
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).DivideRatEnd & sp &
+                   Se(I).Cases(L).UseFS_STR_SoinNailFacing & sp &
+                   Se(I).Cases(L).FS_STR_SoilNailFacing & sp &
+                   Se(I).Cases(L).FS_STR_SoilNailFacingPermanent & sp &
+                   Se(I).Cases(L).UseSoilReinf_FS & sp &
+                   Se(I).Cases(L).FS_SteelStrip_Static & sp &
+                   Se(I).Cases(L).FS_SteelStrip_Eq & sp &
+                   Se(I).Cases(L).FS_SteelGrid_Static & sp &
+                   Se(I).Cases(L).FS_SteelGrid_Eq & sp &
+                   Se(I).Cases(L).FS_Geosynthetics_Static & sp &
+                   Se(I).Cases(L).FS_Geosynthetics_Eq & ListSeparator
                 End If
 
                 If Versio >= 4196 Then
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).DoNotUseNetWaterMethod & sp
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).DoNotUseNetWaterMethod & sp
                 End If
 
                 If Versio >= 4068 Then
-                    SoilCodesToString = SoilCodesToString & Se(I).S(L).UseGlobalMultiplierInParatie & ListSeparator
+                    SoilCodesToString = SoilCodesToString & Se(I).Cases(L).UseGlobalMultiplierInParatie & ListSeparator
                 End If
 
                 'End of list

@@ -113,7 +113,7 @@ Partial Module SoilReinforcement
                                 description &= TextDecoder.Decode("", 61536) & project.Stiffeners(Index).Name
                         End Select
                     Case 3
-                        description &= TextDecoder.Decode("", 62173) & Math.Round(project.Slabs(Index).H, project.GeneralInfo.ah) & TextDecoder.Decode("", 58109) & project.GeneralInfo.d
+                        description &= TextDecoder.Decode("", 62173) & Math.Round(project.Slabs(Index).Height, project.GeneralInfo.ah) & TextDecoder.Decode("", 58109) & project.GeneralInfo.d
                 End Select
             End If
 

@@ -108,7 +108,7 @@ Partial Module SoilReinforcement
                     End Select
                 Case 3
                     Dim TypeOfElementDescriptionJson As New Dictionary(Of String, Object)
-                    TypeOfElementDescriptionJson.Add(TextDecoder.Decode("蜟", 59802), System.Math.Round(project.Slabs(Index).H, project.GeneralInfo.ah))
+                    TypeOfElementDescriptionJson.Add(TextDecoder.Decode("蜟", 59802), System.Math.Round(project.Slabs(Index).Height, project.GeneralInfo.ah))
                     TypeOfElementDescriptionJson.Add(TextDecoder.Decode("陠", 61296), project.GeneralInfo.d)
                     DetailedDescription.Add(TextDecoder.Decode("牷", 58551), TypeOfElementDescriptionJson)
             End Select

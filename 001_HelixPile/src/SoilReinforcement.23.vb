@@ -44,10 +44,10 @@ Partial Module SoilReinforcement
 
                 If DeepExcavation.Walls(0).Stages(k).SoilCode_Use = True Then
 
-                    Q_SkinSoil = SoilCodeDefaults.Columns(DeepExcavation.Walls(0).Stages(k).SoilCode_Index).S(DeepExcavation.Walls(0).Stages(k).SoilCode_Case).F_Qskin
+                    Q_SkinSoil = SoilCodeDefaults.Columns(DeepExcavation.Walls(0).Stages(k).SoilCode_Index).Cases(DeepExcavation.Walls(0).Stages(k).SoilCode_Case).F_Qskin
                     FSG_STR = " x Fqskin: " & Math.Round(Q_SkinSoil, 3)
 
-                    If SoilCodeDefaults.Columns(DeepExcavation.Walls(0).Stages(k).SoilCode_Index).S(DeepExcavation.Walls(0).Stages(k).SoilCode_Case).AllowFSgeoUSER = False Then
+                    If SoilCodeDefaults.Columns(DeepExcavation.Walls(0).Stages(k).SoilCode_Index).Cases(DeepExcavation.Walls(0).Stages(k).SoilCode_Case).AllowFSgeoUSER = False Then
                         FS_GEO_0 = 1.65
                         FSG_STR = " x FSgeo: " & Math.Round(FS_GEO_0, 3) & " x Fqskin: " & Math.Round(Q_SkinSoil, 3)
                     End If

@@ -206,8 +206,8 @@ Partial Friend Module SoilReinforcement
                 Dim D1, D2 As Double
 
                 'Ok just get max and min bar dimeter for compression investigation
-                D1 = WallsColl(iCol).AnalysisSettings.SLB_MinBar.D
-                D2 = WallsColl(iCol).AnalysisSettings.SLB_MaxBar.D
+                D1 = WallsColl(iCol).AnalysisSettings.SLB_MinBar.Diameter
+                D2 = WallsColl(iCol).AnalysisSettings.SLB_MaxBar.Diameter
 
                 Dim ExamineHighSeismicConfinement As Boolean
 

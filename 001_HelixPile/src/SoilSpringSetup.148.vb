@@ -423,7 +423,7 @@ FINO:
 
             Dim LoadIndex As Integer = Min(FOOTING.IsActive.GetUpperBound(BinaryResources.GetInt(1)), s)
 
-            If SOIL.SoilCode_Use = True Then gamma = SoilCodeDefaults.Columns(SOIL.SoilCode_Index).S(SOIL.SoilCode_Case).F_LP
+            If SOIL.SoilCode_Use = True Then gamma = SoilCodeDefaults.Columns(SOIL.SoilCode_Index).Cases(SOIL.SoilCode_Case).F_LP
 
             If (If(Not (XProfilefooting <= FOOTING.CenterX + FOOTING.BaseWidthX / BinaryResources.GetDouble(11)), 1, 0) = BinaryResources.GetInt(1) And If(Not (XProfilefooting >= FOOTING.CenterX - FOOTING.BaseWidthX / BinaryResources.GetDouble(11)), 1, 0) = BinaryResources.GetInt(1)) AndAlso Z > FOOTING.BaseElevation Then
                 sigmaVnf = BinaryResources.GetDouble(8)

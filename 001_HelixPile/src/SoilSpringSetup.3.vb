@@ -490,8 +490,8 @@ PRDACH2:
                     t1y = BinaryResources.GetDouble(9)
                     If EksarteLoop(springIdx, depthIdx) Then
                         If nodes(depthIdx).SoilCode_Use And X2ORActivexSoils_List(wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx)).UseInVariation Then
-                            f12l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).S(nodes(depthIdx).SoilCode_Index).F_Su
-                            t1y = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).S(nodes(depthIdx).SoilCode_Index).F_C
+                            f12l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).Cases(nodes(depthIdx).SoilCode_Index).F_Su
+                            t1y = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).Cases(nodes(depthIdx).SoilCode_Index).F_C
                         End If
                         ' Side A undrained value is UndrainedShearStrength * SKASMAconst / f12l.
                         ' For example, 50 with SKASMAconst 1 and F_Su 1.4 gives about 35.71.
@@ -502,7 +502,7 @@ PRDACH2:
                             wall.ActiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                         ElseIf wall.ActiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8) Then
                             If nodes(depthIdx).SoilCode_Use And X2ORActivexSoils_List(wall.ActiveSpringsA(springIdx).SoilIndex(depthIdx)).UseInVariation Then
-                                f1l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).S(nodes(depthIdx).SoilCode_Case).F_Fr
+                                f1l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).Cases(nodes(depthIdx).SoilCode_Case).F_Fr
                                 ' When a soil code applies, the scaled angle is reduced through
                                 ' its tangent: the tangent is divided by F_Fr and turned back into
                                 ' an angle with Atan. For example, a tangent of 0.60 with F_Fr
@@ -524,7 +524,7 @@ PRDACH2:
                             wall.PassiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                         ElseIf wall.PassiveSpringsA(springIdx).e(depthIdx) = BinaryResources.GetDouble(8) Then
                             If nodes(depthIdx).SoilCode_Use And X2ORActivexSoils_List(wall.PassiveSpringsA(springIdx).SoilIndex(depthIdx)).UseInVariation Then
-                                f1l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).S(nodes(depthIdx).SoilCode_Case).F_Fr
+                                f1l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).Cases(nodes(depthIdx).SoilCode_Case).F_Fr
                                 f1y = Math.Atan(Math.Tan(X2ORActivexSoils_List(wall.PassiveSpringsA(springIdx).SoilIndex(depthIdx)).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / f1l)
                             Else
                                 f1y = X2ORActivexSoils_List(wall.PassiveSpringsA(springIdx).SoilIndex(depthIdx)).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
@@ -539,8 +539,8 @@ PRDACH2:
                     t1y = BinaryResources.GetDouble(9)
                     If EksarteLoopZ(springIdx, depthIdx) Then
                         If nodes(depthIdx).SoilCode_Use And X2ORActivexSoils_List(wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx)).UseInVariation Then
-                            f12l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).S(nodes(depthIdx).SoilCode_Index).F_Su
-                            t1y = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).S(nodes(depthIdx).SoilCode_Index).F_C
+                            f12l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).Cases(nodes(depthIdx).SoilCode_Index).F_Su
+                            t1y = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).Cases(nodes(depthIdx).SoilCode_Index).F_C
                         End If
                         KKK(springIdx, depthIdx) = X2ORActivexSoils_List(wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx)).UndrainedShearStrength * SKASMAconst / f12l
                         If UndrainedFixOnActivexZ(springIdx, depthIdx) Then
@@ -548,7 +548,7 @@ PRDACH2:
                             wall.ActiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                         ElseIf wall.ActiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8) Then
                             If nodes(depthIdx).SoilCode_Use And X2ORActivexSoils_List(wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx)).UseInVariation Then
-                                f1l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).S(nodes(depthIdx).SoilCode_Case).F_Fr
+                                f1l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).Cases(nodes(depthIdx).SoilCode_Case).F_Fr
                                 f1y = Math.Atan(Math.Tan(X2ORActivexSoils_List(wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx)).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / f1l)
                             Else
                                 f1y = X2ORActivexSoils_List(wall.ActiveSpringsB(springIdx).SoilIndex(depthIdx)).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)
@@ -562,7 +562,7 @@ PRDACH2:
                             wall.PassiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8)
                         ElseIf wall.PassiveSpringsB(springIdx).e(depthIdx) = BinaryResources.GetDouble(8) Then
                             If nodes(depthIdx).SoilCode_Use And X2ORActivexSoils_List(wall.PassiveSpringsB(springIdx).SoilIndex(depthIdx)).UseInVariation Then
-                                f1l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).S(nodes(depthIdx).SoilCode_Case).F_Fr
+                                f1l = SoilCodeDefaults.Columns(nodes(depthIdx).SoilCode_Index).Cases(nodes(depthIdx).SoilCode_Case).F_Fr
                                 f1y = Math.Atan(Math.Tan(X2ORActivexSoils_List(wall.PassiveSpringsB(springIdx).SoilIndex(depthIdx)).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)) / f1l)
                             Else
                                 f1y = X2ORActivexSoils_List(wall.PassiveSpringsB(springIdx).SoilIndex(depthIdx)).FrictionAngle * BinaryResources.GetDouble(10) / BinaryResources.GetDouble(90)

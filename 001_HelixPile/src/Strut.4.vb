@@ -161,11 +161,11 @@ Partial Module StrutHelpers
                     If Nu_ST <= BinaryResources.GetDouble(8) Then Nu_ST = BinaryResources.GetDouble(1)
 
                 Case 3
-                    A_ST = Pr.Slabs(Me.SP_Index).A
+                    A_ST = Pr.Slabs(Me.SP_Index).Area
                     E_ST = Pr.Concrete(Pr.Slabs(SP_Index).ConcMatIndex).E
                     Nu_ST = Pr.Concrete(Pr.Slabs(SP_Index).ConcMatIndex).v
-                    Ixx_ST = Pr.Slabs(SP_Index).Ixx
-                    Iyy_ST = Pr.Slabs(SP_Index).Iyy
+                    Ixx_ST = Pr.Slabs(SP_Index).MomentOfInertiaX
+                    Iyy_ST = Pr.Slabs(SP_Index).InertiaY
                     J_ST = Math.Sqrt(Ixx_ST ^ 2.0 + Iyy_ST ^ 2.0)
                     If Nu_ST <= BinaryResources.GetDouble(8) Then Nu_ST = BinaryResources.GetDouble(286)
             End Select

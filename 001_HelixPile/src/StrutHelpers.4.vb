@@ -82,7 +82,7 @@ Partial Module StrutHelpers
                                             ' difference of half the waler width and half the wall
                                             ' thickness. For example, a 0.6 wall and a 1.0 waler
                                             ' give -0.3 + 0.5 = 0.2.
-                                            W_Begin = -TempWALL.Diaphragm(0).Tf * EE.GeneralInfo.x / 2 + W_Begin / 2
+                                            W_Begin = -TempWALL.Diaphragm(0).FlangeThickness * EE.GeneralInfo.x / 2 + W_Begin / 2
                                         Else
                                             W_Begin = Walers(WL1_Index).Return_MyPlanWidth(EE.DesignLoads, EE.Connectors2, Walers(WL1_Index).WL_Index, EE, False)
                                             W_Begin = -TempWALL.Width / 2 + W_Begin / 2
@@ -140,7 +140,7 @@ Partial Module StrutHelpers
                                             Dim TempWALL As WallDesign.Wall = EE.ReturnWallSectionFromWallSegment(EE.WallPerimeters(Walers(WL2_Index).WP_Index).SEGS(Wall_Index1_Of_ConnWall), Walers(WL2_Index).WP_Index)
                                             If TempWALL IsNot Nothing Then
                                                 If TempWALL.WallTypeClassIndex = WallClassType.Diaphragm Then
-                                                    W_End = -TempWALL.Diaphragm(0).Tf * EE.GeneralInfo.x / 2 + W_End / 2
+                                                    W_End = -TempWALL.Diaphragm(0).FlangeThickness * EE.GeneralInfo.x / 2 + W_End / 2
                                                 Else
                                                     W_End = Walers(WL2_Index).Return_MyPlanWidth(EE.DesignLoads, EE.Connectors2, Walers(WL2_Index).WL_Index, EE, False)
                                                     W_End = -TempWALL.Width / 2 + W_End / 2

@@ -350,7 +350,7 @@ Partial Module StrutHelpers
                 Case 2
                     ResultWeight = LfreeN * GF.Stiffeners(Me.SP_Index).GetWeight(GF.StructuralMaterials, GF.GeneralInfo)
                 Case 3
-                    ResultWeight = LfreeN * GF.Slabs(Me.SP_Index).W
+                    ResultWeight = LfreeN * GF.Slabs(Me.SP_Index).Weight
             End Select
             Return (ResultWeight)
         End Function
@@ -392,7 +392,7 @@ Partial Module StrutHelpers
                 Case 2
                     W_w = GF.Stiffeners(Me.SP_Index).GetWeight(GF.StructuralMaterials, GF.GeneralInfo)
                 Case 3
-                    W_w = GF.Slabs(Me.SP_Index).W
+                    W_w = GF.Slabs(Me.SP_Index).Weight
             End Select
             Return (LfreeN * W_w)
         End Function
@@ -412,7 +412,7 @@ Partial Module StrutHelpers
                 Case 2
                     W_w = GF.Stiffeners(Me.SP_Index).GetWeight(GF.StructuralMaterials, GF.GeneralInfo)
                 Case 3
-                    W_w = GF.Slabs(Me.SP_Index).W
+                    W_w = GF.Slabs(Me.SP_Index).Weight
             End Select
             Return (W_w)
         End Function

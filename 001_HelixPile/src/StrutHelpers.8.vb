@@ -194,7 +194,7 @@ Partial Module StrutHelpers
                     Section_Area = myparent.Stiffeners(Me.SP_Index).A
                     E = myparent.Stiffeners(Me.SP_Index).ReturnE(myparent.GeneralInfo, myparent.StructuralMaterials)
                 Case 3
-                    Section_Area = myparent.Slabs(Me.SP_Index).A
+                    Section_Area = myparent.Slabs(Me.SP_Index).Area
                     E = myparent.Concrete(myparent.Slabs(Me.SP_Index).ConcMatIndex).E
             End Select
             Return Section_Area * E * myparent.GeneralInfo.Ratio

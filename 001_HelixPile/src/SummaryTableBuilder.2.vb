@@ -104,7 +104,7 @@ Partial Module SummaryTableBuilder
             End If
 
 
-            For i = 0 To SoilCodeDefaults.Columns(SoilCodeIndex).S.Count - 1
+            For i = 0 To SoilCodeDefaults.Columns(SoilCodeIndex).Cases.Count - 1
                 Dim NewDsIndex As Integer = ds + 1 + i
                 'Create a new design section
                 ADD_DesignSection(CountryLookup.DesignSections(), ds, True)
@@ -114,7 +114,7 @@ Partial Module SummaryTableBuilder
                 'update the name
                 ds = ParentDs
                 DesignSections(NewDsIndex).Name = CStr(ds) & "_" & SoilCodeDefaults.Columns(SoilCodeIndex).Name & "_" _
-                    & SoilCodeDefaults.Columns(SoilCodeIndex).S(i).Name
+                    & SoilCodeDefaults.Columns(SoilCodeIndex).Cases(i).Name
 
                 DesignSections(NewDsIndex).BoringIndex = DesignSections(NewDsIndex).BoringIndex
 

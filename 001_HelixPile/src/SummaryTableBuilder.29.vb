@@ -145,14 +145,14 @@ Partial Module SummaryTableBuilder
                 Else
                     If Wall_i.UsePlainConcrete = False Then
 
-                        EqString1 = EqString1 & TextDecoder.Decode("", 61941) & Math.Round(Wall_i.Diaphragm(0).H, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RStop(0).N, 2) & TextDecoder.Decode("", 57912) & Wall_i.Diaphragm(0).RStop(0).R.Name & TextDecoder.Decode("", 63697) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62927)
+                        EqString1 = EqString1 & TextDecoder.Decode("", 61941) & Math.Round(Wall_i.Diaphragm(0).Height, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RStop(0).Position2, 2) & TextDecoder.Decode("", 57912) & Wall_i.Diaphragm(0).RStop(0).Bar.Name & TextDecoder.Decode("", 63697) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62927)
 
                         'rebar yield and conc
                         EqString1 = EqString1 & TextDecoder.Decode("", 63674) & sSize & TextDecoder.Decode("", 60763) & Math.Round(Wall_i.FyRebar, 2) & TextDecoder.Decode("", 61057) & UDCText & TextDecoder.Decode("", 62495) & sSize & TextDecoder.Decode("", 59229) & Math.Round(Wall_i.Fc, 2) & UDCText
 
                     Else
 
-                        EqString1 = EqString1 & TextDecoder.Decode("", 61941) & Math.Round(Wall_i.Diaphragm(0).H, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 63697) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62927)
+                        EqString1 = EqString1 & TextDecoder.Decode("", 61941) & Math.Round(Wall_i.Diaphragm(0).Height, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 63697) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62927)
                         'Conc
                         EqString1 = EqString1 & TextDecoder.Decode("", 63689) & sSize & TextDecoder.Decode("", 59867) & Math.Round(Wall_i.FcTP, 2) & TextDecoder.Decode("", 58731) & sSize & TextDecoder.Decode("", 61288) & sSize & TextDecoder.Decode("", 59229) & Math.Round(Wall_i.Fc, 2) & UDCText
 
@@ -183,7 +183,7 @@ Partial Module SummaryTableBuilder
                 Else
                     If Wall_i.UsePlainConcrete = False Then
 
-                        EqString1 = EqString1 & TextDecoder.Decode("", 61941) & Math.Round(Wall_i.Diaphragm(0).H, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RStop(0).N, 2) & TextDecoder.Decode("", 57912) & Wall_i.Diaphragm(0).RStop(0).R.Name & TextDecoder.Decode("", 63697) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62927)
+                        EqString1 = EqString1 & TextDecoder.Decode("", 61941) & Math.Round(Wall_i.Diaphragm(0).Height, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RStop(0).Position2, 2) & TextDecoder.Decode("", 57912) & Wall_i.Diaphragm(0).RStop(0).Bar.Name & TextDecoder.Decode("", 63697) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62927)
                         'rebar yield and conc
                         EqString1 = EqString1 & TextDecoder.Decode("", 63674) & sSize & TextDecoder.Decode("", 60763) & Math.Round(Wall_i.FyRebar, 2) & TextDecoder.Decode("", 61057) & UDCText & TextDecoder.Decode("", 62495) & sSize & TextDecoder.Decode("", 59229) & Math.Round(Wall_i.Fc, 2) & UDCText
 
@@ -196,7 +196,7 @@ Partial Module SummaryTableBuilder
 
                     Else
 
-                        EqString1 = EqString1 & TextDecoder.Decode("", 61941) & Math.Round(Wall_i.Diaphragm(0).H, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 63697) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62927)
+                        EqString1 = EqString1 & TextDecoder.Decode("", 61941) & Math.Round(Wall_i.Diaphragm(0).Height, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 63697) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62927)
                         'Conc
                         EqString1 = EqString1 & TextDecoder.Decode("", 63689) & sSize & TextDecoder.Decode("", 59867) & Math.Round(Wall_i.FcTP, 2) & TextDecoder.Decode("", 58731) & sSize & TextDecoder.Decode("", 61288) & sSize & TextDecoder.Decode("", 61443) & Math.Round(Wall_i.Fc, 2) & UDCText
 
@@ -213,13 +213,13 @@ Partial Module SummaryTableBuilder
                 Else
                     If Wall_i.UsePlainConcrete = False Then
 
-                        EqString1 = EqString1 & TextDecoder.Decode("", 61941) & Math.Round(Wall_i.Diaphragm(0).H, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RStop(0).N, 2) & TextDecoder.Decode("", 57912) & Wall_i.Diaphragm(0).RStop(0).R.Name & TextDecoder.Decode("", 63697) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62927)
+                        EqString1 = EqString1 & TextDecoder.Decode("", 61941) & Math.Round(Wall_i.Diaphragm(0).Height, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RStop(0).Position2, 2) & TextDecoder.Decode("", 57912) & Wall_i.Diaphragm(0).RStop(0).Bar.Name & TextDecoder.Decode("", 63697) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62927)
                         'rebar yield and conc
                         EqString1 = EqString1 & TextDecoder.Decode("", 63674) & sSize & TextDecoder.Decode("", 60763) & Math.Round(Wall_i.FyRebar, 2) & TextDecoder.Decode("", 61057) & UDCText & TextDecoder.Decode("", 62495) & sSize & TextDecoder.Decode("", 59229) & Math.Round(Wall_i.Fc, 2) & UDCText
 
                     Else
 
-                        EqString1 = EqString1 & TextDecoder.Decode("", 61941) & Math.Round(Wall_i.Diaphragm(0).H, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 63697) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62927)
+                        EqString1 = EqString1 & TextDecoder.Decode("", 61941) & Math.Round(Wall_i.Diaphragm(0).Height, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 63697) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62927)
                         'Conc
                         EqString1 = EqString1 & TextDecoder.Decode("", 63689) & sSize & TextDecoder.Decode("", 59867) & Math.Round(Wall_i.FcTP, 2) & TextDecoder.Decode("", 58731) & sSize & TextDecoder.Decode("", 61288) & sSize & TextDecoder.Decode("", 59229) & Math.Round(Wall_i.Fc, 2) & UDCText
 
@@ -229,20 +229,20 @@ Partial Module SummaryTableBuilder
                 '********************************************************************************************
             Case 4
                 If WantLineDescriptor = False Then
-                    EqString1 = EqString1 & TextDecoder.Decode("", 59257) & Math.Round(Wall_i.Diaphragm(0).H, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RStop(0).N, 2) & TextDecoder.Decode("", 59993) & Wall_i.Diaphragm(0).RStop(0).R.Name & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RSbot(0).N, 2) & TextDecoder.Decode("", 61449) & Wall_i.Diaphragm(0).RSbot(0).R.Name & TextDecoder.Decode("", 60731) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62649)
+                    EqString1 = EqString1 & TextDecoder.Decode("", 59257) & Math.Round(Wall_i.Diaphragm(0).Height, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RStop(0).Position2, 2) & TextDecoder.Decode("", 59993) & Wall_i.Diaphragm(0).RStop(0).Bar.Name & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RSbot(0).Position2, 2) & TextDecoder.Decode("", 61449) & Wall_i.Diaphragm(0).RSbot(0).Bar.Name & TextDecoder.Decode("", 60731) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62649)
 
                     If Wall_i.WallTypeClassIndex = BinaryResources.GetInt(75) Or Wall_i.WallTypeClassIndex = BinaryResources.GetInt(76) Then
-                        EqString1 = EqString1 & TextDecoder.Decode("", 60678) & Math.Round(Wall_i.Diaphragm(0).Bf, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 57508) & Math.Round(Wall_i.Diaphragm(0).Tf, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 62159) & Math.Round(Wall_i.Diaphragm(0).Tw, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 62649)
+                        EqString1 = EqString1 & TextDecoder.Decode("", 60678) & Math.Round(Wall_i.Diaphragm(0).FlangeWidth, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 57508) & Math.Round(Wall_i.Diaphragm(0).FlangeThickness, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 62159) & Math.Round(Wall_i.Diaphragm(0).WebThickness, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 62649)
                     End If
 
                     'rebar yield and conc
                     EqString1 = EqString1 & TextDecoder.Decode("", 63674) & sSize & TextDecoder.Decode("", 60763) & Math.Round(Wall_i.FyRebar, 2) & TextDecoder.Decode("", 61057) & UDCText & TextDecoder.Decode("", 62495) & sSize & TextDecoder.Decode("", 59229) & Math.Round(Wall_i.Fc, 2) & UDCText
 
                 Else
-                    EqString1 = EqString1 & TextDecoder.Decode("", 59257) & Math.Round(Wall_i.Diaphragm(0).H, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RStop(0).N, 2) & TextDecoder.Decode("", 57940) & Wall_i.Diaphragm(0).RStop(0).R.Name & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RSbot(0).N, 2) & TextDecoder.Decode("", 63256) & Wall_i.Diaphragm(0).RSbot(0).R.Name & TextDecoder.Decode("", 60731) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62649)
+                    EqString1 = EqString1 & TextDecoder.Decode("", 59257) & Math.Round(Wall_i.Diaphragm(0).Height, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RStop(0).Position2, 2) & TextDecoder.Decode("", 57940) & Wall_i.Diaphragm(0).RStop(0).Bar.Name & TextDecoder.Decode("", 58398) & Math.Round(Wall_i.Diaphragm(0).RSbot(0).Position2, 2) & TextDecoder.Decode("", 63256) & Wall_i.Diaphragm(0).RSbot(0).Bar.Name & TextDecoder.Decode("", 60731) & Math.Round(Wall_i.S, 2) & TextDecoder.Decode("", 61057) & DesiLRText & TextDecoder.Decode("", 62649)
 
                     If Wall_i.WallTypeClassIndex = BinaryResources.GetInt(75) Or Wall_i.WallTypeClassIndex = BinaryResources.GetInt(76) Then
-                        EqString1 = EqString1 & TextDecoder.Decode("", 60678) & Math.Round(Wall_i.Diaphragm(0).Bf, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 57508) & Math.Round(Wall_i.Diaphragm(0).Tf, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 62159) & Math.Round(Wall_i.Diaphragm(0).Tw, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 62649)
+                        EqString1 = EqString1 & TextDecoder.Decode("", 60678) & Math.Round(Wall_i.Diaphragm(0).FlangeWidth, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 57508) & Math.Round(Wall_i.Diaphragm(0).FlangeThickness, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 62159) & Math.Round(Wall_i.Diaphragm(0).WebThickness, 2) & TextDecoder.Decode("", 61057) & FcUDCText & TextDecoder.Decode("", 62649)
                     End If
 
                     'rebar yield and conc

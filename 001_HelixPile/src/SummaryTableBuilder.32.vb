@@ -129,10 +129,10 @@ Partial Module SummaryTableBuilder
                 '
                 Project.AnalysisSettings.WL_MinBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), Project.AnalysisSettings.WL_MinBar.Name)
                 Project.AnalysisSettings.WL_MaxBar = SlabDesign.RebarFrom(CountryLookup.Rebars(), Project.AnalysisSettings.WL_MaxBar.Name)
-                Dim TheMinBar As Double = Project.AnalysisSettings.WL_MinBar.D 'User Defined Min Bar Size
-                Dim TheMaxBar As Double = Project.AnalysisSettings.WL_MaxBar.D 'User Defined Max Bar Size
+                Dim TheMinBar As Double = Project.AnalysisSettings.WL_MinBar.Diameter 'User Defined Min Bar Size
+                Dim TheMaxBar As Double = Project.AnalysisSettings.WL_MaxBar.Diameter 'User Defined Max Bar Size
                 If TheMaxBar = BinaryResources.GetDouble(8) Then
-                    TheMaxBar = CountryLookup.Rebars(CountryLookup.Rebars().GetUpperBound(BinaryResources.GetInt(1))).D
+                    TheMaxBar = CountryLookup.Rebars(CountryLookup.Rebars().GetUpperBound(BinaryResources.GetInt(1))).Diameter
                 End If
                 '
                 Dim ConcreteMessage As String

@@ -122,7 +122,7 @@ Partial Module SummaryTableBuilder
                 ShearReinforcementRebar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "12")
                 If ShearReinforcementRebar.Name = "" Then ShearReinforcementRebar = SlabDesign.RebarFrom(CountryLookup.Rebars(), GeometryHelpers.ConfigTextTwo & "W3")
                 Dim fAC As Double = UnitConversions.MaterialTable(UnitsSystem.SI).Dx / UnitConversions.MaterialTable(Unitsystem.UnitSystem - 1).Dx
-                ShearReinforcementSize = Math.Round(Math.Min(0.25 * fAC, myWall.Diaphragm(0).H / 8), 3)
+                ShearReinforcementSize = Math.Round(Math.Min(0.25 * fAC, myWall.Diaphragm(0).Height / 8), 3)
             End If
 
             Dim MyChoice As DialogResult = DialogResult.No
@@ -148,13 +148,13 @@ Partial Module SummaryTableBuilder
                     End If
                     If MyChoice = Windows.Forms.DialogResult.Yes Then
                         myWall.Diaphragm(0).Rv = ShearReinforcementRebar
-                        myWall.Diaphragm(0).Sv = ShearReinforcementSize
+                        myWall.Diaphragm(0).ShearSpacingVertical = ShearReinforcementSize
                     End If
                 End If
 
                 'Shear reinforcement spacing
                 MyChoice = DialogResult.No
-                If myWall.Diaphragm(0).Sv = 0 Then
+                If myWall.Diaphragm(0).ShearSpacingVertical = 0 Then
                     msg = "Error: Diaphragm (Single slab)" & myWall.Name & " has no shear slab reinforcement spacing defined."
                     msg &= ControlChars.NewLine & "A fallback spacing has been assigned; specifically, " & ShearReinforcementSize & ControlChars.NewLine & "Please note that " & programName & " uses the materials menu default setting for basic reinforcements: " & Unitsystem.Finish & ControlChars.NewLine & ControlChars.NewLine & "Do you want to automatically adjust the shear spacing using the fallback distance"
                     If show_warning_message Then
@@ -167,7 +167,7 @@ Partial Module SummaryTableBuilder
                         MyChoice = Windows.Forms.DialogResult.Yes
                     End If
                     If MyChoice = Windows.Forms.DialogResult.Yes Then
-                        myWall.Diaphragm(0).Sv = ShearReinforcementSize
+                        myWall.Diaphragm(0).ShearSpacingVertical = ShearReinforcementSize
                     End If
                 End If
 
@@ -192,13 +192,13 @@ Partial Module SummaryTableBuilder
                         End If
                         If MyChoice = Windows.Forms.DialogResult.Yes Then
                             myWall.Diaphragm(i).Rv = ShearReinforcementRebar
-                            myWall.Diaphragm(i).Sv = ShearReinforcementSize
+                            myWall.Diaphragm(i).ShearSpacingVertical = ShearReinforcementSize
                         End If
                     End If
 
                     'Shear reinforcement spacing
                     MyChoice = DialogResult.No
-                    If myWall.Diaphragm(i).Sv = 0 Then
+                    If myWall.Diaphragm(i).ShearSpacingVertical = 0 Then
                         msg = "Error: Diaphragm " & myWall.Name & " has no shear slab " & i.ToString & " reinforcement spacing defined."
                         msg &= ControlChars.NewLine & "A fallback spacing has been assigned; specifically, " & ShearReinforcementSize & ControlChars.NewLine & "Please note that " & programName & " uses the materials menu default setting for basic reinforcements: " & Unitsystem.Finish & ControlChars.NewLine & ControlChars.NewLine & "Do you want to automatically adjust the shear spacing using the fallback distance"
                         If show_warning_message Then
@@ -211,7 +211,7 @@ Partial Module SummaryTableBuilder
                             MyChoice = Windows.Forms.DialogResult.Yes
                         End If
                         If MyChoice = Windows.Forms.DialogResult.Yes Then
-                            myWall.Diaphragm(i).Sv = ShearReinforcementSize
+                            myWall.Diaphragm(i).ShearSpacingVertical = ShearReinforcementSize
                         End If
                     End If
 
@@ -374,15 +374,15 @@ Partial Module SummaryTableBuilder
             SBs(i).WebThickness = UnitConversion.Scale
             SBs(i).MomentOfInertiaX = SBs(i).FlangeWidth * SBs(i).Height ^ 3 / 12
             SBs(i).InertiaY = SBs(i).FlangeWidth ^ 3 * SBs(i).Height / 12
-            SBs(i).RStop(1).C = 3
-            SBs(i).RSbot(1).C = 3
-            SBs(i).RStop(1).N = 3
-            SBs(i).RSbot(1).N = 3
-            SBs(i).RStop(1).R = SlabDesign.RebarFrom(CountryLookup.Rebars(), "N10")
-            SBs(i).RSbot(1).R = SlabDesign.RebarFrom(CountryLookup.Rebars(), "N10")
+            SBs(i).RStop(1).CentreCoord = 3
+            SBs(i).RSbot(1).CentreCoord = 3
+            SBs(i).RStop(1).Position2 = 3
+            SBs(i).RSbot(1).Position2 = 3
+            SBs(i).RStop(1).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "N10")
+            SBs(i).RSbot(1).Bar = SlabDesign.RebarFrom(CountryLookup.Rebars(), "N10")
             SBs(i).Weight = SBs(i).Area * Parameters.Concrete(1).g * UnitConversion.Span ^ 3
-            SBs(i).RStop(1).Ast = SBs(i).RStop(1).N * SBs(i).RStop(1).R.SteelArea
-            SBs(i).RSbot(1).Ast = SBs(i).RSbot(1).N * SBs(i).RSbot(1).R.SteelArea
+            SBs(i).RStop(1).SteelArea = SBs(i).RStop(1).Position2 * SBs(i).RStop(1).Bar.SteelArea
+            SBs(i).RSbot(1).SteelArea = SBs(i).RSbot(1).Position2 * SBs(i).RSbot(1).Bar.SteelArea
             SBs(i).Fmax = Math.Round(SlabDesign.Pu_RectSlab(SBs(i), 1.5, 0.75, 1.5, UnitConversion.UnitSystem), 0)
             SBs(i).Fall = Math.Round(SBs(i).Fmax / (1.5 * 0.85 * 0.95), 0)
             SBs(i).Mmax = Math.Round(SlabDesign.Mn_Conc_Rect(SBs(i), True, SlabDesign.MaterialCodes(1).Fb, UnitConversion.UnitSystem), 0)

@@ -175,9 +175,9 @@ Partial Module SummaryTableBuilder
             'then prompt, if not skip applying the slope factor
             Dim slopeCase As Integer = Supports(BinaryResources.GetInt(1)).SoilCode_Case
             Dim applySlope As Boolean
-            If SoilCodeDefaults.Columns(sectionIndex).S(slopeCase).UseSlopeFactorForTiebackShear Then
+            If SoilCodeDefaults.Columns(sectionIndex).Cases(slopeCase).UseSlopeFactorForTiebackShear Then
                 If prompt Then
-                    If MsgBox("Warning: Slope-Geometry Simulation requires Tieback Factor of " & Math.Round(SoilCodeDefaults.Columns(sectionIndex).S(slopeCase).SlopeFactorForTiebackShear, BinaryResources.GetInt(2)) & " and Uses the Tieback Shear Design Parameter representing cohesion intercept just as a resistance for shear, but should the slope-geometry, Case-By-Case Tieback Shear Factor be applied to this design section?", CType(BinaryResources.GetInt(15), MsgBoxStyle), UnitConversions.AppTitle & " Design Section Could Be Affected By Tieback-Shear Design Parameters of SLOPE GEOMETRY") = BinaryResources.GetInt(17) Then
+                    If MsgBox("Warning: Slope-Geometry Simulation requires Tieback Factor of " & Math.Round(SoilCodeDefaults.Columns(sectionIndex).Cases(slopeCase).SlopeFactorForTiebackShear, BinaryResources.GetInt(2)) & " and Uses the Tieback Shear Design Parameter representing cohesion intercept just as a resistance for shear, but should the slope-geometry, Case-By-Case Tieback Shear Factor be applied to this design section?", CType(BinaryResources.GetInt(15), MsgBoxStyle), UnitConversions.AppTitle & " Design Section Could Be Affected By Tieback-Shear Design Parameters of SLOPE GEOMETRY") = BinaryResources.GetInt(17) Then
                         applySlope = BinaryResources.GetInt(0) <> 0
                     End If
                 Else
@@ -188,7 +188,7 @@ Partial Module SummaryTableBuilder
                 If applySlope Then
                     Supports(BinaryResources.GetInt(1)).Option_IncreaseBaseShearDueToTiebacks = BinaryResources.GetInt(0) <> 0
                     Supports(BinaryResources.GetInt(1)).UseFactorForTiebackShear = BinaryResources.GetInt(0) <> 0
-                    Supports(BinaryResources.GetInt(1)).FactorTiebackShear = SoilCodeDefaults.Columns(sectionIndex).S(slopeCase).SlopeFactorForTiebackShear
+                    Supports(BinaryResources.GetInt(1)).FactorTiebackShear = SoilCodeDefaults.Columns(sectionIndex).Cases(slopeCase).SlopeFactorForTiebackShear
 
                 End If
             End If
@@ -198,9 +198,9 @@ Partial Module SummaryTableBuilder
             'then prompt, if not skip
             Dim applyNormalTiebackIgnore As Boolean
 
-            If SoilCodeDefaults.Columns(sectionIndex).S(slopeCase).IgnoreNormalTiebackAtWall And Not Supports(BinaryResources.GetInt(1)).IgnoreTiebackNormalAtWall Then
+            If SoilCodeDefaults.Columns(sectionIndex).Cases(slopeCase).IgnoreNormalTiebackAtWall And Not Supports(BinaryResources.GetInt(1)).IgnoreTiebackNormalAtWall Then
                 If prompt Then
-                    If MsgBox("Warning: Slope-Geometry Simulation requires Tieback Factor of " & Math.Round(SoilCodeDefaults.Columns(sectionIndex).S(slopeCase).SlopeFactorForTiebackShear, BinaryResources.GetInt(2)) & " and Uses the Tieback Shear Design Parameter representing cohesion intercept just as a resistance for shear, but should the slope-geometry, Case-By-Case Tieback Shear Factor be applied to this design section?", CType(BinaryResources.GetInt(15), MsgBoxStyle), UnitConversions.AppTitle & " Design Section Could Be Affected By Tieback-Shear Design Parameters of SLOPE GEOMETRY") = BinaryResources.GetInt(17) Then
+                    If MsgBox("Warning: Slope-Geometry Simulation requires Tieback Factor of " & Math.Round(SoilCodeDefaults.Columns(sectionIndex).Cases(slopeCase).SlopeFactorForTiebackShear, BinaryResources.GetInt(2)) & " and Uses the Tieback Shear Design Parameter representing cohesion intercept just as a resistance for shear, but should the slope-geometry, Case-By-Case Tieback Shear Factor be applied to this design section?", CType(BinaryResources.GetInt(15), MsgBoxStyle), UnitConversions.AppTitle & " Design Section Could Be Affected By Tieback-Shear Design Parameters of SLOPE GEOMETRY") = BinaryResources.GetInt(17) Then
                         applyNormalTiebackIgnore = BinaryResources.GetInt(0) <> 0
                     End If
                 Else

@@ -448,7 +448,7 @@ Partial Module SummaryTableBuilder
                         If Stages(k).SoilCode_Use Then
                             codeIndex = Stages(k).SoilCode_Index
                             caseIndex = Stages(k).SoilCode_Case
-                            If SoilCodeDefaults.Columns(codeIndex).S(caseIndex).UseWallFS Then
+                            If SoilCodeDefaults.Columns(codeIndex).Cases(caseIndex).UseWallFS Then
                                 Stages(k).FS_STR_Wall = FS_STR_ULT
                             End If
                         End If
@@ -490,13 +490,13 @@ Partial Module SummaryTableBuilder
                     Throw New Exception
                 End If
 
-                For i = 0 To SoilCodeDefaults.Columns(Min_IndexCase).S.Count - 1
+                For i = 0 To SoilCodeDefaults.Columns(Min_IndexCase).Cases.Count - 1
                     newIndex = index + 1 + i
                     ADD_DesignSection(DS, index, True)
                     index = originalIndex
                     AnalisysCodeSelection(Min_IndexCase, i, BinaryResources.GetInt(17), True, False)
                     index = originalIndex
-                    DS(newIndex).Name = CStr(index) & TextDecoder.Decode("", 59370) & SoilCodeDefaults.Columns(Min_IndexCase).Name & TextDecoder.Decode("", 59370) & SoilCodeDefaults.Columns(Min_IndexCase).S(i).Name
+                    DS(newIndex).Name = CStr(index) & TextDecoder.Decode("", 59370) & SoilCodeDefaults.Columns(Min_IndexCase).Name & TextDecoder.Decode("", 59370) & SoilCodeDefaults.Columns(Min_IndexCase).Cases(i).Name
                     DS(newIndex).BoringIndex = DS(newIndex).BoringIndex
                     DS(newIndex).LinkToDesignSection = True
                     DS(newIndex).LinkIndex = index

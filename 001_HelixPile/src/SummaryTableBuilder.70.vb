@@ -371,7 +371,7 @@ Partial Module SummaryTableBuilder
 
                         Case 3
                             Dim detaildescription As New Dictionary(Of String, Object)
-                            detaildescription.Add(TurkishText.JSON_Depth, Math.Round(S.Slabs(i.Index).H, S.GeneralInfo.ah))
+                            detaildescription.Add(TurkishText.JSON_Depth, Math.Round(S.Slabs(i.Index).Height, S.GeneralInfo.ah))
                             detaildescription.Add(TurkishText.JSON_PanelWidth, S.GeneralInfo.d)
 
                             [single].Add(TextDecoder.Decode("", 60119), detaildescription)

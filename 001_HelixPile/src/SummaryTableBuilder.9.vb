@@ -336,7 +336,7 @@ Partial Friend Module SummaryTableBuilder
                             mySoilCodeTable(1, nr) = "All Stages"
                             If mySoilCodeTable_SoilCodeIndex_reference >= 0 Then
                                 mySoilCodeTable(2, nr) = SoilCodeDefaults.Columns(mySoilCodeTable_SoilCodeIndex_reference).Name
-                                mySoilCodeTable(3, nr) = SoilCodeDefaults.Columns(mySoilCodeTable_SoilCodeIndex_reference).S(mySoilCodeTable_CaseCodeIndex_reference).Name
+                                mySoilCodeTable(3, nr) = SoilCodeDefaults.Columns(mySoilCodeTable_SoilCodeIndex_reference).Cases(mySoilCodeTable_CaseCodeIndex_reference).Name
                             Else
                                 mySoilCodeTable(2, nr) = "None"
                                 mySoilCodeTable(3, nr) = "-------"
@@ -375,7 +375,7 @@ Partial Friend Module SummaryTableBuilder
 
                                 If mySoilCodeTable_SoilCodeIndex_reference >= 0 Then
                                     mySoilCodeTable(2, nr) = SoilCodeDefaults.Columns(mySoilCodeTable_SoilCodeIndex_reference).Name
-                                    mySoilCodeTable(3, nr) = SoilCodeDefaults.Columns(mySoilCodeTable_SoilCodeIndex_reference).S(mySoilCodeTable_CaseCodeIndex_reference).Name
+                                    mySoilCodeTable(3, nr) = SoilCodeDefaults.Columns(mySoilCodeTable_SoilCodeIndex_reference).Cases(mySoilCodeTable_CaseCodeIndex_reference).Name
                                 Else
                                     mySoilCodeTable(2, nr) = "None"
                                     mySoilCodeTable(3, nr) = "-------"

@@ -248,18 +248,18 @@ Friend Class TimberCirSec
         Me.SectionConcreteSection.Type = 10
         Me.SectionConcreteSection.TimberMatIndex = Me.TimberId
 
-        Me.SectionConcreteSection.H = Me.D
+        Me.SectionConcreteSection.Height = Me.D
         ' A and Ixx take the stored Aeq and Ieq, not values derived from D here. Those fields
         ' change only in getA, getAbearing, getI and ReadFromXML.
-        Me.SectionConcreteSection.A = Me.Aeq
+        Me.SectionConcreteSection.Area = Me.Aeq
         ' Iyy mirrors Ixx because the section is round.
-        Me.SectionConcreteSection.Ixx = Me.Ieq 'this is reversed (yes it is)
-        Me.SectionConcreteSection.Iyy = Me.SectionConcreteSection.Ixx
+        Me.SectionConcreteSection.MomentOfInertiaX = Me.Ieq 'this is reversed (yes it is)
+        Me.SectionConcreteSection.InertiaY = Me.SectionConcreteSection.MomentOfInertiaX
     End Sub
     Friend Sub ParametrizationFromConcreteSection(ByRef concretesection As ConcreteSection)
         'This sectiontype now uses multilayer Rectangular sections.
         Name = concretesection.Name
-        D = concretesection.H
+        D = concretesection.Height
         TimberId = concretesection.TimberMatIndex
     End Sub
 

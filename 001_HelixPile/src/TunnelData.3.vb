@@ -218,10 +218,10 @@ Partial Module TunnelData
                         Dim ReqAssymBurstReinf As Double = TunnelSoilInstance.ReturnMinSealBurstReinforcement
                         '---------------------------------------------------------------------
                         If DiamCircTBM > 0 Then
-                            DiamCircTBM *= concSection.Bf * ds.ProjectInfo.Span
+                            DiamCircTBM *= concSection.FlangeWidth * ds.ProjectInfo.Span
                         End If
                         If ReqAssymBurstReinf > 0 Then
-                            ReqAssymBurstReinf *= concSection.Bf * ds.ProjectInfo.Span
+                            ReqAssymBurstReinf *= concSection.FlangeWidth * ds.ProjectInfo.Span
                             DiamCircTBM = Math.Max(ReqAssymBurstReinf, DiamCircTBM)
                         End If
 
@@ -234,17 +234,17 @@ Partial Module TunnelData
                         Dim IndexMax As Integer = GeometryHelpers.DoubleArray_FindMaxPoint(segr.Mi, jp)
                         Dim IndexMin As Integer = GeometryHelpers.DoubleArray_FindMaxPoint(segr.Mi, jp)
 
-                        internalforces(0).MomentX = segr.Mi(IndexMax, jp) * concSection.Bf * ds.ProjectInfo.Span
-                        internalforces(0).AxialForce = segr.Ni(IndexMax, jp) * concSection.Bf * ds.ProjectInfo.Span
+                        internalforces(0).MomentX = segr.Mi(IndexMax, jp) * concSection.FlangeWidth * ds.ProjectInfo.Span
+                        internalforces(0).AxialForce = segr.Ni(IndexMax, jp) * concSection.FlangeWidth * ds.ProjectInfo.Span
 
-                        internalforces(1).MomentX = segr.Mi(IndexMin, jp) * concSection.Bf * ds.ProjectInfo.Span
-                        internalforces(1).AxialForce = segr.Ni(IndexMin, jp) * concSection.Bf * ds.ProjectInfo.Span
+                        internalforces(1).MomentX = segr.Mi(IndexMin, jp) * concSection.FlangeWidth * ds.ProjectInfo.Span
+                        internalforces(1).AxialForce = segr.Ni(IndexMin, jp) * concSection.FlangeWidth * ds.ProjectInfo.Span
 
                         Dim optim As New ShearDesign.ShearCalculator
 
 
-                        dDfMax = concSection.Bf / h_beam
-                        dDbMinMax = concSection.Bf / t2_beam
+                        dDfMax = concSection.FlangeWidth / h_beam
+                        dDbMinMax = concSection.FlangeWidth / t2_beam
 
                         Dim MainBarsDesignation As String
 
@@ -261,7 +261,7 @@ Partial Module TunnelData
                             Dim ABC As CompositeLiningSection = CType(ss.LiningSections(segr.sectionId).copyme, CompositeLiningSection)
 
                             concSection.RStop.Item(0).UseSpacing = True
-                            concSection.RStop(0).Space = Math.Round(concSection.Bf / concSection.RStop(0).N, ds.ProjectInfo.Alignment + 1)
+                            concSection.RStop(0).Space = Math.Round(concSection.FlangeWidth / concSection.RStop(0).Position2, ds.ProjectInfo.Alignment + 1)
                             If ABC.ReinforcementSets.Count > 0 Then
                                 ABC.ReinforcementSets(0) = concSection.RStop(0)
                             End If
@@ -269,7 +269,7 @@ Partial Module TunnelData
                             If ABC.ReinforcementSets.Count = BinaryResources.GetInt(3) Then
 
                                 concSection.RSbot.Item(0).UseSpacing = True
-                                concSection.RSbot(0).Space = Math.Round(concSection.Bf / concSection.RSbot(0).N, ds.ProjectInfo.Alignment + 1)
+                                concSection.RSbot(0).Space = Math.Round(concSection.FlangeWidth / concSection.RSbot(0).Position2, ds.ProjectInfo.Alignment + 1)
                                 ABC.ReinforcementSets(1) = concSection.RSbot(0)
                             End If
                             resultList.Add(ABC)

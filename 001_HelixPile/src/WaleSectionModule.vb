@@ -65,10 +65,10 @@ Module WaleSectionModule
         UsedWaleSections(0).SL = New SectionModule.ConcreteSection(0)
         'steel
         Call SlabReportHelpers.SlabResetReinforcementLayers(UsedWaleSections(0).SL, 0, 0)
-        UsedWaleSections(0).SL.RStop(0).R.Name = "HRB555"
-        UsedWaleSections(0).SL.RSbot(0).R.Name = "HRB555"
-        UsedWaleSections(0).SL.RSbot(0).R.Name = "Q345"
-        UsedWaleSections(0).SL.RStop(0).R.Name = "Q345"
+        UsedWaleSections(0).SL.RStop(0).Bar.Name = "HRB555"
+        UsedWaleSections(0).SL.RSbot(0).Bar.Name = "HRB555"
+        UsedWaleSections(0).SL.RSbot(0).Bar.Name = "Q345"
+        UsedWaleSections(0).SL.RStop(0).Bar.Name = "Q345"
         'Beam
         UsedWaleSections(0).BM.DES = "Q345"
         UsedWaleSections(0).BM.D = 48
@@ -87,8 +87,8 @@ Module WaleSectionModule
         UsedWaleSections(0).SL.Height = 80
         UsedWaleSections(0).SL.FlangeWidth = 80
         UsedWaleSections(0).SL.WebThickness = 80
-        UsedWaleSections(0).SL.RSbot(0).C = 5
-        UsedWaleSections(0).SL.RStop(0).C = 5
+        UsedWaleSections(0).SL.RSbot(0).CentreCoord = 5
+        UsedWaleSections(0).SL.RStop(0).CentreCoord = 5
         UsedWaleSections(0).SL.Area = UsedWaleSections(0).SL.Height * UsedWaleSections(0).SL.FlangeWidth
         UsedWaleSections(0).Beta = 90
         UsedWaleSections(0).Auto_Internal = True
@@ -126,8 +126,8 @@ Module WaleSectionModule
         Catch ex As Exception
             ich = ""
             Call SlabReportHelpers.SlabResetReinforcementLayers(WaleSection.SL, 0, 0)
-            WaleSection.SL.RStop(0).R.Name = "HRB400"
-            WaleSection.SL.RSbot(0).R.Name = "HRB400"
+            WaleSection.SL.RStop(0).Bar.Name = "HRB400"
+            WaleSection.SL.RSbot(0).Bar.Name = "HRB400"
             Call SlabReportHelpers.SlabToString(ich, WaleSection.SL, tab, Version)
         End Try
         S = S + ich

@@ -201,7 +201,7 @@ Partial Module WalerAnalysis
                     Return aStr
 
                 Case 1
-                    Return pl.pn & Math.Round(relTruss.SL.H, aUnits.Alignment) & pl.pm & Math.Round(relTruss.SL.Bf, aUnits.Alignment)
+                    Return pl.pn & Math.Round(relTruss.SL.Height, aUnits.Alignment) & pl.pm & Math.Round(relTruss.SL.FlangeWidth, aUnits.Alignment)
 
             End Select
 

@@ -241,7 +241,7 @@ Partial Module WalerAnalysis
                         mySelfWeight = ListOfSteelSections(Me.WL_Index).BM.W
                         If ListOfSteelSections(Me.WL_Index).UseMultipleBeams Then mySelfWeight = mySelfWeight * ListOfSteelSections(Me.WL_Index).nBeams
                     Else
-                        mySelfWeight = ListOfSteelSections(Me.WL_Index).SL.W
+                        mySelfWeight = ListOfSteelSections(Me.WL_Index).SL.Weight
                     End If
                 Case 1 : mySelfWeight = ListOfCustomSections(Me.WL_Index).PrimaryBeam.W
                 Case 2 : mySelfWeight = ListOfSolidRectangularConcreteSections(Me.WL_Index).GetWeight(ListOfConcreteSections, bw)
@@ -452,11 +452,11 @@ Partial Module WalerAnalysis
                                 WSELFG = WSELFG * nBeams
                             End If
                         Case 1
-                            A = ba.DesignLoads(Me.WL_Index).SL.A
+                            A = ba.DesignLoads(Me.WL_Index).SL.Area
                             E4 = ba.Concrete(ba.DesignLoads(Me.WL_Index).ConcMatIndex).ElasticModulus
                             WSELFG = A * ba.Concrete(ba.DesignLoads(Me.WL_Index).ConcMatIndex).UnitWeight * ba.GeneralInfo.Span ^ 2.0#
-                            Ixx = SteelBeamXml.RectIxx(ba.DesignLoads(Me.WL_Index).SL.Bf, ba.DesignLoads(Me.WL_Index).SL.H)
-                            Iyy = SteelBeamXml.RectIxx(ba.DesignLoads(Me.WL_Index).SL.H, ba.DesignLoads(Me.WL_Index).SL.Bf)
+                            Ixx = SteelBeamXml.RectIxx(ba.DesignLoads(Me.WL_Index).SL.FlangeWidth, ba.DesignLoads(Me.WL_Index).SL.Height)
+                            Iyy = SteelBeamXml.RectIxx(ba.DesignLoads(Me.WL_Index).SL.Height, ba.DesignLoads(Me.WL_Index).SL.FlangeWidth)
                             Jaq = Math.Sqrt(Ixx ^ 2.0# + Iyy ^ 2.0#)
                             If imuc <= 0.0# Then imuc = 0.28
                     End Select
@@ -479,12 +479,12 @@ Partial Module WalerAnalysis
                     imuc = ba.StructuralMaterials(ba.Bearings(Me.WL_Index).TimbMatIndex).PoissonRatio
                     If imuc <= 0.0# Then imuc = 1.0
                 Case 3 'Solid rectangular beam
-                    A = ba.DesignLoads(Me.WL_Index).SL.A
+                    A = ba.DesignLoads(Me.WL_Index).SL.Area
                     E4 = ba.Concrete(ba.DesignLoads(Me.WL_Index).SL.ConcMatIndex).ElasticModulus
                     imuc = ba.Concrete(ba.DesignLoads(Me.WL_Index).SL.ConcMatIndex).PoissonRatio
                     WSELFG = A * ba.Concrete(ba.DesignLoads(Me.WL_Index).ConcMatIndex).UnitWeight * ba.GeneralInfo.Span ^ 2.0#
-                    Ixx = ba.DesignLoads(Me.WL_Index).SL.Ixx
-                    Iyy = ba.DesignLoads(Me.WL_Index).SL.Iyy
+                    Ixx = ba.DesignLoads(Me.WL_Index).SL.MomentOfInertiaX
+                    Iyy = ba.DesignLoads(Me.WL_Index).SL.InertiaY
                     Jaq = Math.Sqrt(Ixx ^ 2.0# + Iyy ^ 2.0#)
                     If imuc <= 0.0# Then imuc = 0.28
             End Select

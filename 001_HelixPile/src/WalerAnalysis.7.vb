@@ -241,8 +241,8 @@ Partial Module WalerAnalysis
                                             WaleCapBeamWidth = wall_obj.Width / BinaryResources.GetDouble(11)
                                             InitialoneDSAfterExcavation = wall_obj.Width
                                             If wall_obj.WallTypeClassIndex = BinaryResources.GetInt(75) Then
-                                                WaleCapBeamWidth = wall_obj.Diaphragm(BinaryResources.GetInt(1)).Tf * AcadObject.Span / BinaryResources.GetDouble(11)
-                                                InitialoneDSAfterExcavation = wall_obj.Diaphragm(BinaryResources.GetInt(1)).Tf * AcadObject.Span
+                                                WaleCapBeamWidth = wall_obj.Diaphragm(BinaryResources.GetInt(1)).FlangeThickness * AcadObject.Span / BinaryResources.GetDouble(11)
+                                                InitialoneDSAfterExcavation = wall_obj.Diaphragm(BinaryResources.GetInt(1)).FlangeThickness * AcadObject.Span
                                             End If
                                         Else
                                             Dim DSindex As Integer = g_.WallPerimeters(Me.WP_Index).SEGS(Me.WS_Index).DSindex
@@ -297,7 +297,7 @@ Partial Module WalerAnalysis
                                             Dim wall_obj As WallDesign.Wall = g_.Walls(g_.WallPerimeters(WL1.WP_Index).SEGS(WL1.WS_Index).WallSectionIndex)
                                             LinkedWallWidth = wall_obj.Width
                                             If wall_obj.WallTypeClassIndex = BinaryResources.GetInt(75) Then
-                                                LinkedWallWidth = wall_obj.Diaphragm(BinaryResources.GetInt(1)).Tf * AcadObject.Span
+                                                LinkedWallWidth = wall_obj.Diaphragm(BinaryResources.GetInt(1)).FlangeThickness * AcadObject.Span
                                             End If
                                         Else
                                             Dim DSindex As Integer = g_.WallPerimeters(WL1.WP_Index).SEGS(WL1.WS_Index).DSindex

@@ -429,36 +429,36 @@ Partial Module WallDesign
                         Case 4
                             ThisConcreteMember.UseUserRebars = CBool(BinaryResources.GetInt(1))
                             'Apply default values
-                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(95)
-                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).R = DefaultRebarType
-                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Ast = ThisConcreteMember.RStop(BinaryResources.GetInt(1)).N * ThisConcreteMember.RStop(BinaryResources.GetInt(1)).R.SteelArea
+                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(95)
+                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Bar = DefaultRebarType
+                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).SteelArea = ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Position2 * ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Bar.SteelArea
 
                         Case 0
                             ThisConcreteMember.UseUserRebars = CBool(BinaryResources.GetInt(1))
                             'Apply default values
-                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).N = SmallestRebarSize
-                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).R = DefaultRebarType
-                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Ast = ThisConcreteMember.RStop(BinaryResources.GetInt(1)).N * ThisConcreteMember.RStop(BinaryResources.GetInt(1)).R.SteelArea
-                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).N = SmallestRebarSize
-                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).R = DefaultRebarType
-                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Ast = ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).N * ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).R.SteelArea
+                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Position2 = SmallestRebarSize
+                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Bar = DefaultRebarType
+                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).SteelArea = ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Position2 * ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Bar.SteelArea
+                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Position2 = SmallestRebarSize
+                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Bar = DefaultRebarType
+                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).SteelArea = ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Position2 * ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Bar.SteelArea
                         Case 1
-                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(92)
-                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).R = DefaultRebarType
-                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Ast = ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).N * ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).R.SteelArea
+                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(92)
+                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Bar = DefaultRebarType
+                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).SteelArea = ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Position2 * ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Bar.SteelArea
 
-                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).N = ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).N * ThisConcreteMember.FlangeWidth / ThisConcreteMember.WebThickness
-                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).R = DefaultRebarType
-                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Ast = ThisConcreteMember.RStop(BinaryResources.GetInt(1)).N * ThisConcreteMember.RStop(BinaryResources.GetInt(1)).R.SteelArea
+                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Position2 = ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Position2 * ThisConcreteMember.FlangeWidth / ThisConcreteMember.WebThickness
+                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Bar = DefaultRebarType
+                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).SteelArea = ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Position2 * ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Bar.SteelArea
                         Case 2
 
-                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).N = BinaryResources.GetDouble(92)
-                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).R = DefaultRebarType
-                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Ast = ThisConcreteMember.RStop(BinaryResources.GetInt(1)).N * ThisConcreteMember.RStop(BinaryResources.GetInt(1)).R.SteelArea
+                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Position2 = BinaryResources.GetDouble(92)
+                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Bar = DefaultRebarType
+                            ThisConcreteMember.RStop(BinaryResources.GetInt(1)).SteelArea = ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Position2 * ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Bar.SteelArea
                             ''' calculated N                                                  N1          Bf                      Tw
-                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).N = ThisConcreteMember.RStop(BinaryResources.GetInt(1)).N * ThisConcreteMember.FlangeWidth / ThisConcreteMember.WebThickness
-                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).R = DefaultRebarType
-                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Ast = ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).N * ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).R.SteelArea
+                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Position2 = ThisConcreteMember.RStop(BinaryResources.GetInt(1)).Position2 * ThisConcreteMember.FlangeWidth / ThisConcreteMember.WebThickness
+                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Bar = DefaultRebarType
+                            ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).SteelArea = ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Position2 * ThisConcreteMember.RSbot(BinaryResources.GetInt(1)).Bar.SteelArea
                     End Select
                 Next
 

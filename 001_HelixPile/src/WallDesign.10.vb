@@ -472,7 +472,7 @@ eee:
         End If
 
         If vf.ShearSpacingHorizontal > BinaryResources.GetDouble(8) Then
-            Amed = vf.ShearRebar.Ast * vf.FlangeWidth / vf.ShearSpacingHorizontal
+            Amed = vf.ShearRebar.SteelArea * vf.FlangeWidth / vf.ShearSpacingHorizontal
         End If
         Smed = vf.ShearSpacingVertical
 
@@ -505,7 +505,7 @@ eee:
                     If unitSystem >= BinaryResources.GetInt(3) Then vf.ModifyUnits(iww, CBool(BinaryResources.GetInt(1)))
                     Amed = BinaryResources.GetDouble(8)
                     If vf.ShearSpacingHorizontal > BinaryResources.GetDouble(8) Then
-                        Amed = vf.ShearRebar.Ast * vf.FlangeWidth / vf.ShearSpacingHorizontal
+                        Amed = vf.ShearRebar.SteelArea * vf.FlangeWidth / vf.ShearSpacingHorizontal
                     End If
                     Smed = vf.ShearSpacingVertical
                 End If

@@ -8,7 +8,7 @@ Partial Module WallDesign
         Dim Zone As Double = BinaryResources.GetDouble(95)
         If i >= BinaryResources.GetInt(3) Then Zone = e.Scale
         Dim Sbar As Double = WW.S * Zone
-        Dim H As Double = WW.Diaphragm(BinaryResources.GetInt(1)).H
+        Dim H As Double = WW.Diaphragm(BinaryResources.GetInt(1)).Height
         If WW.UseReinforcement = False Then H = WW.Width * Zone
         Dim a As Double = H / BinaryResources.GetDouble(11)
         Dim As_reinforce As Double
@@ -39,7 +39,7 @@ Partial Module WallDesign
         End If
 
         Instr.Add_SimpleEqual(GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 58816), TextDecoder.Decode("", 60953), Math.Round(Fcu, BinaryResources.GetInt(2)) & TextDecoder.Decode("", 59540) & GeometryHelpers.ConfigTextOne & TextDecoder.Decode("", 62341) & Math.Round(Vli, e.Style + BinaryResources.GetInt(3)), e.Material & TextDecoder.Decode("", 62094) & e.Finish & TextDecoder.Decode("", 59941))
-        As_reinforce = WW.Diaphragm(BinaryResources.GetInt(1)).A
+        As_reinforce = WW.Diaphragm(BinaryResources.GetInt(1)).Area
         If If(Not (H <= BinaryResources.GetDouble(17) * Sbar), 1, 0) = BinaryResources.GetInt(1) Or WW.WallType = BinaryResources.GetInt(1) Then
             Ms = As_reinforce * Vli / BinaryResources.GetDouble(11)
             Instr.Add_TwoParameterMultiply(TextDecoder.Decode("", 63540), TextDecoder.Decode("", 60982), TextDecoder.Decode("", 58951), TextDecoder.Decode("", 63422), GeometryHelpers.ConfigTextTwo & TextDecoder.Decode("", 58816), TextDecoder.Decode("", 60953), CStr(Math.Round(Ms, e.Style + BinaryResources.GetInt(3))), e.Material & TextDecoder.Decode("", 62094) & e.Finish & TextDecoder.Decode("", 58375))
@@ -81,7 +81,7 @@ Partial Module WallDesign
         Dim Zone As Double = BinaryResources.GetDouble(95)
         If i >= BinaryResources.GetInt(3) Then Zone = e.Scale
         Dim Sbar As Double = WW.S * Zone
-        Dim H As Double = WW.Diaphragm(BinaryResources.GetInt(1)).H
+        Dim H As Double = WW.Diaphragm(BinaryResources.GetInt(1)).Height
         If WW.UseReinforcement = False Then H = WW.Width * Zone
         Dim a As Double = H / BinaryResources.GetDouble(11)
         Dim Ec As Double = CountryLookup.Project3D.Concrete(WW.ConcMatIndex).g
@@ -97,7 +97,7 @@ Partial Module WallDesign
         Dim Vli As Double = SlabDesign.ShearStrengthAci318(BinaryResources.GetInt(1), WW.Fc, BinaryResources.GetDouble(111), i, e, BinaryResources.GetInt(0) <> 0, Reduced) * Plia
         Dim Instr As New FormulaFormatting.FractionBuilder
         Dim Art As Double = WW.S * Zone - H
-        Dim As_reinforce As Double = WW.Diaphragm(BinaryResources.GetInt(1)).A
+        Dim As_reinforce As Double = WW.Diaphragm(BinaryResources.GetInt(1)).Area
         If WW.WallType = BinaryResources.GetInt(3) And WW.Secant_MultipleEmptyPiles Then
             Dim ne As Double = H
             If WW.Secant_EmptyPile_Different Then ne = WW.Secant_EmptyPile_Size * e.Scale
@@ -145,7 +145,7 @@ Partial Module WallDesign
         Dim ocr As Double = Project.Concrete(odz).Fc
         If i >= BinaryResources.GetInt(3) Then Zone = e.Scale
         Dim Sbar As Double = WW.S * Zone
-        Dim H As Double = WW.Diaphragm(BinaryResources.GetInt(1)).H
+        Dim H As Double = WW.Diaphragm(BinaryResources.GetInt(1)).Height
         If WW.UseReinforcement = False Then H = WW.Width * Zone
         Dim a As Double = H / BinaryResources.GetDouble(11)
         '--------define maximum moment capacity for plain pile--------------
@@ -160,7 +160,7 @@ Partial Module WallDesign
 
         Dim Vli As Double = SlabDesign.ShearStrengthAci318(BinaryResources.GetInt(1), ocr, Fcu, i, e, BinaryResources.GetInt(0) <> 0, BinaryResources.GetInt(0) <> 0)
         Dim Art As Double = WW.S * Zone - H
-        Dim As_reinforce As Double = WW.Diaphragm(BinaryResources.GetInt(1)).A
+        Dim As_reinforce As Double = WW.Diaphragm(BinaryResources.GetInt(1)).Area
         If WW.WallType = BinaryResources.GetInt(3) And WW.Secant_MultipleEmptyPiles Then
             Dim ne As Double = H
             If WW.Secant_EmptyPile_Different Then ne = WW.Secant_EmptyPile_Size * e.Scale
@@ -206,7 +206,7 @@ Partial Module WallDesign
         odz = Math.Min(odz, Project.Concrete.GetUpperBound(BinaryResources.GetInt(1)))
         Dim ocr As Double = Project.Concrete(odz).Fc
         If i >= BinaryResources.GetInt(3) Then Zone = e.Scale
-        Dim H As Double = WW.Diaphragm(BinaryResources.GetInt(1)).H
+        Dim H As Double = WW.Diaphragm(BinaryResources.GetInt(1)).Height
         If WW.UseReinforcement = False Then H = WW.Width * Zone
         '--------define maximum moment capacity for plain pile--------------
         Dim eml As Double = CountryLookup.Project3D.Concrete(WW.ConcMatIndex).g

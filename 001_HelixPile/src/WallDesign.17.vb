@@ -50,7 +50,7 @@ Partial Module WallDesign
                 SlabReportHelpers.SlabToString(a, b.Diaphragm(0), c, d)
             End Try
 
-            a &= CStr(b.Diaphragm(0).IsSpiral) & c & b.Diaphragm(0).ShearRebar.Name & c & CStr(b.Diaphragm(0).ShearRebar.Ast) & c & CStr(b.Diaphragm(0).ShearRebar.D) & c & CStr(b.Diaphragm(0).ShearSpacingHorizontal) & c & CStr(b.Diaphragm(0).ShearSpacingVertical) & vbCrLf
+            a &= CStr(b.Diaphragm(0).IsSpiral) & c & b.Diaphragm(0).ShearRebar.Name & c & CStr(b.Diaphragm(0).ShearRebar.SteelArea) & c & CStr(b.Diaphragm(0).ShearRebar.Diameter) & c & CStr(b.Diaphragm(0).ShearSpacingHorizontal) & c & CStr(b.Diaphragm(0).ShearSpacingVertical) & vbCrLf
         Else
             ii = b.Diaphragm.GetUpperBound(0)
 
@@ -70,7 +70,7 @@ Partial Module WallDesign
                     SlabReportHelpers.SlabToString(a, b.Diaphragm(i), c, d)
                 End Try
 
-                a &= CStr(b.Diaphragm(i).IsSpiral) & c & b.Diaphragm(i).ShearRebar.Name & c & CStr(b.Diaphragm(i).ShearRebar.Ast) & c & CStr(b.Diaphragm(i).ShearRebar.D) & c & CStr(b.Diaphragm(i).ShearSpacingHorizontal) & c & CStr(b.Diaphragm(i).ShearSpacingVertical) & vbCrLf
+                a &= CStr(b.Diaphragm(i).IsSpiral) & c & b.Diaphragm(i).ShearRebar.Name & c & CStr(b.Diaphragm(i).ShearRebar.SteelArea) & c & CStr(b.Diaphragm(i).ShearRebar.Diameter) & c & CStr(b.Diaphragm(i).ShearSpacingHorizontal) & c & CStr(b.Diaphragm(i).ShearSpacingVertical) & vbCrLf
             Next
         End If
 

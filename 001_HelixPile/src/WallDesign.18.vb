@@ -119,11 +119,11 @@ Partial Module WallDesign
                 index = index + Str.Length + 0
 
                 Str = GetTextToChar(Data, index, Length, delimiter, 0)
-                Wall.Diaphragm(1).ShearRebar.Ast = Str
+                Wall.Diaphragm(1).ShearRebar.SteelArea = Str
                 index = index + Str.Length + 0
 
                 Str = GetTextToChar(Data, index, Length, delimiter, 0)
-                Wall.Diaphragm(1).ShearRebar.D = Str
+                Wall.Diaphragm(1).ShearRebar.Diameter = Str
                 index = index + Str.Length + 0
 
                 Str = GetTextToChar(Data, index, Length, delimiter, 0)
@@ -169,11 +169,11 @@ Partial Module WallDesign
                 index = index + Str.Length + 0
 
                 Str = GetTextToChar(Data, index, Length, delimiter, 0)
-                Wall.Diaphragm(index1).ShearRebar.Ast = Str
+                Wall.Diaphragm(index1).ShearRebar.SteelArea = Str
                 index = index + Str.Length + 0
 
                 Str = GetTextToChar(Data, index, Length, delimiter, 0)
-                Wall.Diaphragm(index1).ShearRebar.D = Str
+                Wall.Diaphragm(index1).ShearRebar.Diameter = Str
                 index = index + Str.Length + 0
 
                 Str = GetTextToChar(Data, index, Length, delimiter, 0)

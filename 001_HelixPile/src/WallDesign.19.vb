@@ -123,10 +123,10 @@ Partial Module WallDesign
                 myWallSec.Diaphragm(BinaryResources.GetInt(1)).ShearRebar.Name = myVal
                 counter += myVal.Length + BinaryResources.GetInt(0)
                 myVal = GetTextToChar(myText, counter, stringend, myDelimiter, BinaryResources.GetInt(0))
-                myWallSec.Diaphragm(BinaryResources.GetInt(1)).ShearRebar.Ast = myVal
+                myWallSec.Diaphragm(BinaryResources.GetInt(1)).ShearRebar.SteelArea = myVal
                 counter += myVal.Length + BinaryResources.GetInt(0)
                 myVal = GetTextToChar(myText, counter, stringend, myDelimiter, BinaryResources.GetInt(0))
-                myWallSec.Diaphragm(BinaryResources.GetInt(1)).ShearRebar.D = myVal
+                myWallSec.Diaphragm(BinaryResources.GetInt(1)).ShearRebar.Diameter = myVal
                 counter += myVal.Length + BinaryResources.GetInt(0)
                 myVal = GetTextToChar(myText, counter, stringend, myDelimiter, BinaryResources.GetInt(0))
                 myWallSec.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingHorizontal = myVal
@@ -167,11 +167,11 @@ Partial Module WallDesign
                 counter += myVal.Length + BinaryResources.GetInt(0)
 
                 myVal = GetTextToChar(myText, counter, stringend, myDelimiter, BinaryResources.GetInt(0))
-                myWallSec.Diaphragm(i).ShearRebar.Ast = myVal
+                myWallSec.Diaphragm(i).ShearRebar.SteelArea = myVal
                 counter += myVal.Length + BinaryResources.GetInt(0)
 
                 myVal = GetTextToChar(myText, counter, stringend, myDelimiter, BinaryResources.GetInt(0))
-                myWallSec.Diaphragm(i).ShearRebar.D = myVal
+                myWallSec.Diaphragm(i).ShearRebar.Diameter = myVal
                 counter += myVal.Length + BinaryResources.GetInt(0)
 
                 myVal = GetTextToChar(myText, counter, stringend, myDelimiter, BinaryResources.GetInt(0))

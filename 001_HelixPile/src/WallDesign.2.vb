@@ -205,7 +205,7 @@ Partial Module WallDesign
         End If
 
         Dim _EI As Double = 0.0#
-        Dim _Ihd As Double = MyWall.Diaphragm(0).Ixx
+        Dim _Ihd As Double = MyWall.Diaphragm(0).MomentOfInertiaX
         _EI = MyWall.Econc * _Ihd * _S
 
         SetOrAddToEI(solver, _EI, wpb, ym1, ym2, IsAdditive)
@@ -254,7 +254,7 @@ Partial Module WallDesign
                     _EI *= 2.0
                 End If
             Else
-                _EI = MyWall.Econc * Math.PI * MyWall.Diaphragm(0).Ixx * Ix
+                _EI = MyWall.Econc * Math.PI * MyWall.Diaphragm(0).MomentOfInertiaX * Ix
             End If
         End If
 
@@ -283,7 +283,7 @@ Partial Module WallDesign
         If MyWall.Beam.Type = enumSectionType.Channel And MyWall.UseDoubleChannel Then mwc = 2
         ' Steel EI plus concrete rectangle Bf·H³/12 reduced to ConcreteEffectI percent. For
         ' example, Bf 1 and H 0.6 give 0.018, and at 35 percent that is 0.0063.
-        i = _S * (mwc * MyWall.Beam.Ixx * MyWall.Esteel + MyWall.ConcreteEffectI / 100.0 * (MyWall.Diaphragm(0).Bf * MyWall.Diaphragm(0).H ^ 3 / 12.0) * MyWall.Econc)
+        i = _S * (mwc * MyWall.Beam.Ixx * MyWall.Esteel + MyWall.ConcreteEffectI / 100.0 * (MyWall.Diaphragm(0).FlangeWidth * MyWall.Diaphragm(0).Height ^ 3 / 12.0) * MyWall.Econc)
 
         'Set-Up EI in WALL FEM Model
         SetOrAddToEI(solver, i, wpb, ym1, _ym2, IsAdditive)
@@ -448,12 +448,12 @@ Partial Module WallDesign
             'CONCRETE ONLY!
             If MyWall.UsePlainConcrete = False Then
                 For _i = ym1 To _ym2
-                    solver.FlexuralStiffness(_i, wpb) = MyWall.Econc * Math.PI * MyWall.Diaphragm(0).Ixx * S
+                    solver.FlexuralStiffness(_i, wpb) = MyWall.Econc * Math.PI * MyWall.Diaphragm(0).MomentOfInertiaX * S
                 Next _i
             Else
                 'Plain concrete isection assumes secondary pile member for secant/tangent walls
                 For _i = ym1 To _ym2
-                    solver.FlexuralStiffness(_i, wpb) = MyWall.Econc * Math.PI * MyWall.Diaphragm(0).Ixx * S
+                    solver.FlexuralStiffness(_i, wpb) = MyWall.Econc * Math.PI * MyWall.Diaphragm(0).MomentOfInertiaX * S
                 Next _i
             End If
         End If
@@ -464,7 +464,7 @@ Partial Module WallDesign
             Dim _ind As Integer = MyWall.ConcMatIndex
             If MyWall.UnreinforcedConcMatIndex >= 0 Then _ind = MyWall.UnreinforcedConcMatIndex
             Dim Ec As Double = scd(_ind).ElasticModulus
-            Dim _EIsec As Double = 0.45 * Ec * Math.PI * (MyWall.SecondaryPile.H ^ 4 / 64.0) * S
+            Dim _EIsec As Double = 0.45 * Ec * Math.PI * (MyWall.SecondaryPile.Height ^ 4 / 64.0) * S
             If MyWall.Secant_MultipleEmptyPiles = True Then
                 _EIsec *= MyWall.Secant_NemptyPiles
             End If
@@ -507,7 +507,7 @@ Partial Module WallDesign
         ' Combination secant sheet walls add a circular concrete pile at ConcreteEffectI percent
         ' of its gross EI.
         If MyWall.WallTypeClassIndex = enumWallType.Combination_secant_sheet_pile_wall Then
-            y += MyWall.Diaphragm(0).H ^ 4 * Math.PI / 64.0 * MyWall.Econc * MyWall.ConcreteEffectI / 100.0 * S
+            y += MyWall.Diaphragm(0).Height ^ 4 * Math.PI / 64.0 * MyWall.Econc * MyWall.ConcreteEffectI / 100.0 * S
         End If
         SetOrAddToEI(solver, y, wpb, ym1, _ym2, IsAdditive)
     End Sub

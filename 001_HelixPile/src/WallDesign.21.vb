@@ -22,7 +22,7 @@ Partial Module WallDesign
             ' Checked after the wall's own factor, so a user soil-code factor wins when both are
             ' set.
             If DesignObject.Walls(BinaryResources.GetInt(1)).Stages(BinaryResources.GetInt(1)).SoilCode_Use Then
-                F_Wall = UserSectionCode.S(BinaryResources.GetInt(1)).F_Wall
+                F_Wall = UserSectionCode.Cases(BinaryResources.GetInt(1)).F_Wall
             End If
 
             For i As Integer = BinaryResources.GetInt(1) To DesignObject.GetNumberOfWalls() Step BinaryResources.GetInt(0)

@@ -533,13 +533,13 @@ Partial Module WallDesign
         ' index equal to i.
         For i = 0 To ite
             wall.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            wall.UserRebars(i).Cover = wall.RStop(i).C
+            wall.UserRebars(i).Cover = wall.RStop(i).CentreCoord
             ' CInt rounds a fractional bar count to the nearest integer, with ties going to even.
-            wall.UserRebars(i).nBars = CInt(wall.RStop(i).N)
-            wall.UserRebars(i).Bar = wall.RStop(i).R
+            wall.UserRebars(i).nBars = CInt(wall.RStop(i).Position2)
+            wall.UserRebars(i).Bar = wall.RStop(i).Bar
             ' Y is measured from mid-height. For example, Height 1000 and cover 75 put top bars at
             ' 425 and bottom bars at -425.
-            wall.UserRebars(i).Y1 = wall.Height / 2 - wall.RStop(i).C
+            wall.UserRebars(i).Y1 = wall.Height / 2 - wall.RStop(i).CentreCoord
             wall.UserRebars(i).Y2 = wall.UserRebars(i).Y1
 
             ' Bars span the flange width less the same fixed offset at each edge.
@@ -553,10 +553,10 @@ Partial Module WallDesign
         For i = ite + 1 To ite + itc + 1
             jj = jj + 1
             wall.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            wall.UserRebars(i).Cover = wall.RSbot(jj).C
-            wall.UserRebars(i).nBars = CInt(wall.RSbot(jj).N)
-            wall.UserRebars(i).Bar = wall.RSbot(jj).R
-            wall.UserRebars(i).Y1 = -wall.Height / 2 + wall.RSbot(jj).C
+            wall.UserRebars(i).Cover = wall.RSbot(jj).CentreCoord
+            wall.UserRebars(i).nBars = CInt(wall.RSbot(jj).Position2)
+            wall.UserRebars(i).Bar = wall.RSbot(jj).Bar
+            wall.UserRebars(i).Y1 = -wall.Height / 2 + wall.RSbot(jj).CentreCoord
             wall.UserRebars(i).Y2 = wall.UserRebars(i).Y1
 
             wall.UserRebars(i).X1 = -wall.FlangeWidth / 2 + BinaryResources.GetDouble(9)

@@ -7,56 +7,56 @@ Partial Module WallDesign
         Grip.UserRebars.Clear()
         For iTopBars As Integer = 0 To iBarTop Step 1
             Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            Grip.UserRebars(iTopBars).Cover = Grip.RStop(iTopBars).C
-            Grip.UserRebars(iTopBars).nBars = CInt(Grip.RStop(iTopBars).N)
-            Grip.UserRebars(iTopBars).Bar = Grip.RStop(iTopBars).R
-            Grip.UserRebars(iTopBars).Y1 = Grip.Height - Grip.RStop(iTopBars).C
+            Grip.UserRebars(iTopBars).Cover = Grip.RStop(iTopBars).CentreCoord
+            Grip.UserRebars(iTopBars).nBars = CInt(Grip.RStop(iTopBars).Position2)
+            Grip.UserRebars(iTopBars).Bar = Grip.RStop(iTopBars).Bar
+            Grip.UserRebars(iTopBars).Y1 = Grip.Height - Grip.RStop(iTopBars).CentreCoord
             Grip.UserRebars(iTopBars).Y2 = Grip.UserRebars(iTopBars).Y1 'single layer
-            Grip.UserRebars(iTopBars).X1 = -Grip.FlangeWidth / 2 + Grip.RStop(0).C
-            Grip.UserRebars(iTopBars).X2 = +Grip.FlangeWidth / 2 - Grip.RStop(0).C
+            Grip.UserRebars(iTopBars).X1 = -Grip.FlangeWidth / 2 + Grip.RStop(0).CentreCoord
+            Grip.UserRebars(iTopBars).X2 = +Grip.FlangeWidth / 2 - Grip.RStop(0).CentreCoord
         Next
         Dim iBotBars As Integer
         Dim iLayer As Integer = -1
         For iBotBars = iBarTop + 1 To iBarBot + iBarTop + 1 Step 1
             iLayer += 1
             Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            Grip.UserRebars(iBotBars).Cover = Grip.RSbot(iLayer).C
-            Grip.UserRebars(iBotBars).nBars = CInt(Grip.RSbot(iLayer).N)
-            Grip.UserRebars(iBotBars).Bar = Grip.RSbot(iLayer).R
-            Grip.UserRebars(iBotBars).Y1 = Grip.RSbot(iLayer).C
+            Grip.UserRebars(iBotBars).Cover = Grip.RSbot(iLayer).CentreCoord
+            Grip.UserRebars(iBotBars).nBars = CInt(Grip.RSbot(iLayer).Position2)
+            Grip.UserRebars(iBotBars).Bar = Grip.RSbot(iLayer).Bar
+            Grip.UserRebars(iBotBars).Y1 = Grip.RSbot(iLayer).CentreCoord
             Grip.UserRebars(iBotBars).Y2 = Grip.UserRebars(iBotBars).Y1 'single layer
-            Grip.UserRebars(iBotBars).X1 = -Grip.WebThickness / 2 + Grip.RSbot(0).C
-            Grip.UserRebars(iBotBars).X2 = +Grip.WebThickness / 2 - Grip.RSbot(0).C
+            Grip.UserRebars(iBotBars).X1 = -Grip.WebThickness / 2 + Grip.RSbot(0).CentreCoord
+            Grip.UserRebars(iBotBars).X2 = +Grip.WebThickness / 2 - Grip.RSbot(0).CentreCoord
         Next
         iBotBars = Grip.UserRebars.Count - 1
         If Grip.Tsection_HasInnerFlangeReinf Then
             iBotBars = Grip.UserRebars.Count - 1
             iBotBars += 1
             Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            Grip.UserRebars(iBotBars).Cover = Grip.RStop(0).C
+            Grip.UserRebars(iBotBars).Cover = Grip.RStop(0).CentreCoord
             Grip.UserRebars(iBotBars).nBars = Grip.Tsection_InnerFlange.nBars / 2
             Grip.UserRebars(iBotBars).Bar = Grip.Tsection_InnerFlange.Bar
-            Grip.UserRebars(iBotBars).Y1 = Grip.Height - Grip.FlangeThickness + Grip.RStop(0).C
+            Grip.UserRebars(iBotBars).Y1 = Grip.Height - Grip.FlangeThickness + Grip.RStop(0).CentreCoord
             Grip.UserRebars(iBotBars).Y2 = Grip.UserRebars(iBotBars).Y1 'single layer
-            Grip.UserRebars(iBotBars).X1 = -Grip.FlangeWidth / 2 + Grip.RStop(0).C
+            Grip.UserRebars(iBotBars).X1 = -Grip.FlangeWidth / 2 + Grip.RStop(0).CentreCoord
             Grip.UserRebars(iBotBars).X2 = -Grip.WebThickness / 2
             iBotBars += 1
             Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            Grip.UserRebars(iBotBars).Cover = Grip.RStop(0).C
+            Grip.UserRebars(iBotBars).Cover = Grip.RStop(0).CentreCoord
             Grip.UserRebars(iBotBars).nBars = Grip.Tsection_InnerFlange.nBars / 2
             Grip.UserRebars(iBotBars).Bar = Grip.Tsection_InnerFlange.Bar
-            Grip.UserRebars(iBotBars).Y1 = Grip.Height - Grip.FlangeThickness + Grip.RStop(0).C
+            Grip.UserRebars(iBotBars).Y1 = Grip.Height - Grip.FlangeThickness + Grip.RStop(0).CentreCoord
             Grip.UserRebars(iBotBars).Y2 = Grip.UserRebars(iBotBars).Y1 'single layer
-            Grip.UserRebars(iBotBars).X1 = +Grip.FlangeWidth / 2 - Grip.RStop(0).C
+            Grip.UserRebars(iBotBars).X1 = +Grip.FlangeWidth / 2 - Grip.RStop(0).CentreCoord
             Grip.UserRebars(iBotBars).X2 = +Grip.WebThickness / 2
         End If
         If Grip.Tsection_DefineSideBars And Grip.Tsection_RBspace > 0 Then
             Dim YdivTop As Double = Grip.Height
             Dim Ytop As Double = Grip.Height - Grip.FlangeThickness
             iLayer = Grip.RSbot.GetUpperBound(0)
-            Dim Ybot As Double = Grip.RSbot(iLayer).C
+            Dim Ybot As Double = Grip.RSbot(iLayer).CentreCoord
             If iLayer = 0 AndAlso Grip.Tsection_UseWeb2ndLayer Then
-                Ybot = Grip.RSbot(0).C + Grip.ShearRebar.D + Grip.RSbot(0).R.D / 2 + Grip.Tsection_Web2ndLayer.Bar.D / 2
+                Ybot = Grip.RSbot(0).CentreCoord + Grip.ShearRebar.Diameter + Grip.RSbot(0).Bar.D / 2 + Grip.Tsection_Web2ndLayer.Bar.Diameter / 2
             End If
             Dim area As Double = Ytop - Ybot
             Dim nsideBars As Integer = Math.Abs(Int(area / Grip.Tsection_RBspace))
@@ -64,34 +64,34 @@ Partial Module WallDesign
             If nsideBars > 0 Then
                 iBotBars += 1
                 Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-                Grip.UserRebars(iBotBars).Cover = Grip.RSbot(0).C
+                Grip.UserRebars(iBotBars).Cover = Grip.RSbot(0).CentreCoord
                 Grip.UserRebars(iBotBars).nBars = nsideBars
                 Grip.UserRebars(iBotBars).Bar = Grip.Tsection_RBside
                 Grip.UserRebars(iBotBars).Y1 = Grip.Height - Grip.FlangeThickness
                 Grip.UserRebars(iBotBars).Y2 = Ybot + spacing
-                Grip.UserRebars(iBotBars).X1 = +Grip.WebThickness / 2 - Grip.RSbot(0).C
-                Grip.UserRebars(iBotBars).X2 = +Grip.WebThickness / 2 - Grip.RSbot(0).C
+                Grip.UserRebars(iBotBars).X1 = +Grip.WebThickness / 2 - Grip.RSbot(0).CentreCoord
+                Grip.UserRebars(iBotBars).X2 = +Grip.WebThickness / 2 - Grip.RSbot(0).CentreCoord
                 iBotBars += 1
                 Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-                Grip.UserRebars(iBotBars).Cover = Grip.RSbot(0).C
+                Grip.UserRebars(iBotBars).Cover = Grip.RSbot(0).CentreCoord
                 Grip.UserRebars(iBotBars).nBars = nsideBars
                 Grip.UserRebars(iBotBars).Bar = Grip.Tsection_RBside
                 Grip.UserRebars(iBotBars).Y1 = Grip.Height - Grip.FlangeThickness
                 Grip.UserRebars(iBotBars).Y2 = Ybot + spacing
-                Grip.UserRebars(iBotBars).X1 = -Grip.WebThickness / 2 + Grip.RSbot(0).C
-                Grip.UserRebars(iBotBars).X2 = -Grip.WebThickness / 2 + Grip.RSbot(0).C
+                Grip.UserRebars(iBotBars).X1 = -Grip.WebThickness / 2 + Grip.RSbot(0).CentreCoord
+                Grip.UserRebars(iBotBars).X2 = -Grip.WebThickness / 2 + Grip.RSbot(0).CentreCoord
             End If
         End If
         If Grip.Tsection_UseWeb2ndLayer And iBarBot = 0 Then
             iBotBars += 1
             Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            Grip.UserRebars(iBotBars).Cover = Grip.Tsection_Web2ndLayer.Cover + Grip.RSbot(0).C + Grip.RSbot(0).R.D / 2 + Grip.ShearRebar.D + Grip.Tsection_Web2ndLayer.Bar.D / 2
+            Grip.UserRebars(iBotBars).Cover = Grip.Tsection_Web2ndLayer.Cover + Grip.RSbot(0).CentreCoord + Grip.RSbot(0).Bar.D / 2 + Grip.ShearRebar.Diameter + Grip.Tsection_Web2ndLayer.Bar.Diameter / 2
             Grip.UserRebars(iBotBars).nBars = Grip.Tsection_Web2ndLayer.nBars
             Grip.UserRebars(iBotBars).Bar = Grip.Tsection_Web2ndLayer.Bar
             Grip.UserRebars(iBotBars).Y1 = Grip.UserRebars(iBotBars).Cover
             Grip.UserRebars(iBotBars).Y2 = Grip.UserRebars(iBotBars).Y1 'single layer
-            Grip.UserRebars(iBotBars).X1 = -Grip.WebThickness / 2 + Grip.RSbot(0).C
-            Grip.UserRebars(iBotBars).X2 = +Grip.WebThickness / 2 - Grip.RSbot(0).C
+            Grip.UserRebars(iBotBars).X1 = -Grip.WebThickness / 2 + Grip.RSbot(0).CentreCoord
+            Grip.UserRebars(iBotBars).X2 = +Grip.WebThickness / 2 - Grip.RSbot(0).CentreCoord
         End If
     End Sub
     Public Sub ConcreteInvertedTsection_DetermineUserBarsFromWall(ByRef Grip As SectionModule.ConcreteSection)
@@ -102,55 +102,55 @@ Partial Module WallDesign
         Grip.UserRebars.Clear()
         For iTopBars As Integer = 0 To iBarTop Step 1
             Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            Grip.UserRebars(iTopBars).Cover = Grip.RStop(iTopBars).C
-            Grip.UserRebars(iTopBars).nBars = CInt(Grip.RStop(iTopBars).N)
-            Grip.UserRebars(iTopBars).Bar = Grip.RStop(iTopBars).R
-            Grip.UserRebars(iTopBars).Y1 = Grip.Height - Grip.RStop(iTopBars).C
+            Grip.UserRebars(iTopBars).Cover = Grip.RStop(iTopBars).CentreCoord
+            Grip.UserRebars(iTopBars).nBars = CInt(Grip.RStop(iTopBars).Position2)
+            Grip.UserRebars(iTopBars).Bar = Grip.RStop(iTopBars).Bar
+            Grip.UserRebars(iTopBars).Y1 = Grip.Height - Grip.RStop(iTopBars).CentreCoord
             Grip.UserRebars(iTopBars).Y2 = Grip.UserRebars(iTopBars).Y1 'single layer
-            Grip.UserRebars(iTopBars).X1 = -Grip.WebThickness / 2 + Grip.RStop(0).C
-            Grip.UserRebars(iTopBars).X2 = +Grip.WebThickness / 2 - Grip.RStop(0).C
+            Grip.UserRebars(iTopBars).X1 = -Grip.WebThickness / 2 + Grip.RStop(0).CentreCoord
+            Grip.UserRebars(iTopBars).X2 = +Grip.WebThickness / 2 - Grip.RStop(0).CentreCoord
         Next
         Dim iBotBars As Integer
         Dim iLayer As Integer = -1
         For iBotBars = iBarTop + 1 To iBarBot + iBarTop + 1 Step 1
             iLayer += 1
             Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            Grip.UserRebars(iBotBars).Cover = Grip.RSbot(iLayer).C
-            Grip.UserRebars(iBotBars).nBars = CInt(Grip.RSbot(iLayer).N)
-            Grip.UserRebars(iBotBars).Bar = Grip.RSbot(iLayer).R
-            Grip.UserRebars(iBotBars).Y1 = Grip.RSbot(iLayer).C
+            Grip.UserRebars(iBotBars).Cover = Grip.RSbot(iLayer).CentreCoord
+            Grip.UserRebars(iBotBars).nBars = CInt(Grip.RSbot(iLayer).Position2)
+            Grip.UserRebars(iBotBars).Bar = Grip.RSbot(iLayer).Bar
+            Grip.UserRebars(iBotBars).Y1 = Grip.RSbot(iLayer).CentreCoord
             Grip.UserRebars(iBotBars).Y2 = Grip.UserRebars(iBotBars).Y1 'single layer
-            Grip.UserRebars(iBotBars).X1 = -Grip.FlangeWidth / 2 + Grip.RSbot(0).C
-            Grip.UserRebars(iBotBars).X2 = +Grip.FlangeWidth / 2 - Grip.RSbot(0).C
+            Grip.UserRebars(iBotBars).X1 = -Grip.FlangeWidth / 2 + Grip.RSbot(0).CentreCoord
+            Grip.UserRebars(iBotBars).X2 = +Grip.FlangeWidth / 2 - Grip.RSbot(0).CentreCoord
         Next
         iBotBars = Grip.UserRebars.Count - 1
         If Grip.Tsection_HasInnerFlangeReinf Then
             iBotBars = iBotBars + 1
             Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            Grip.UserRebars(iBotBars).Cover = Grip.RStop(0).C
+            Grip.UserRebars(iBotBars).Cover = Grip.RStop(0).CentreCoord
             Grip.UserRebars(iBotBars).nBars = Grip.Tsection_InnerFlange.nBars / 2
             Grip.UserRebars(iBotBars).Bar = Grip.Tsection_InnerFlange.Bar
-            Grip.UserRebars(iBotBars).Y1 = Grip.FlangeThickness - Grip.RSbot(0).C
+            Grip.UserRebars(iBotBars).Y1 = Grip.FlangeThickness - Grip.RSbot(0).CentreCoord
             Grip.UserRebars(iBotBars).Y2 = Grip.UserRebars(iBotBars).Y1 'single layer
-            Grip.UserRebars(iBotBars).X1 = -Grip.FlangeWidth / 2 + Grip.RSbot(0).C
+            Grip.UserRebars(iBotBars).X1 = -Grip.FlangeWidth / 2 + Grip.RSbot(0).CentreCoord
             Grip.UserRebars(iBotBars).X2 = -Grip.WebThickness / 2
             iBotBars += 1
             Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            Grip.UserRebars(iBotBars).Cover = Grip.RStop(0).C
+            Grip.UserRebars(iBotBars).Cover = Grip.RStop(0).CentreCoord
             Grip.UserRebars(iBotBars).nBars = Grip.Tsection_InnerFlange.nBars / 2
             Grip.UserRebars(iBotBars).Bar = Grip.Tsection_InnerFlange.Bar
-            Grip.UserRebars(iBotBars).Y1 = Grip.FlangeThickness - Grip.RSbot(0).C
+            Grip.UserRebars(iBotBars).Y1 = Grip.FlangeThickness - Grip.RSbot(0).CentreCoord
             Grip.UserRebars(iBotBars).Y2 = Grip.UserRebars(iBotBars).Y1 'single layer
-            Grip.UserRebars(iBotBars).X1 = +Grip.FlangeWidth / 2 - Grip.RSbot(0).C
+            Grip.UserRebars(iBotBars).X1 = +Grip.FlangeWidth / 2 - Grip.RSbot(0).CentreCoord
             Grip.UserRebars(iBotBars).X2 = +Grip.WebThickness / 2
         End If
         If Grip.Tsection_DefineSideBars And Grip.Tsection_RBspace > 0 Then
             Dim YdivTop As Double = Grip.Height
             Dim Ytop As Double = Grip.Height - Grip.FlangeThickness
             iLayer = Grip.RStop.GetUpperBound(0)
-            Dim Ybot As Double = Grip.Height - Grip.RStop(iLayer).C
+            Dim Ybot As Double = Grip.Height - Grip.RStop(iLayer).CentreCoord
             If iLayer = 0 AndAlso Grip.Tsection_UseWeb2ndLayer Then
-                Ybot = Grip.Height - Grip.RStop(0).C - Grip.ShearRebar.D - Grip.RStop(0).R.D / 2 - Grip.Tsection_Web2ndLayer.Bar.D / 2
+                Ybot = Grip.Height - Grip.RStop(0).CentreCoord - Grip.ShearRebar.Diameter - Grip.RStop(0).Bar.D / 2 - Grip.Tsection_Web2ndLayer.Bar.Diameter / 2
             End If
             Dim area As Double = Ytop - Ybot
             Dim nsideBars As Integer = Math.Abs(Int(area / Grip.Tsection_RBspace))
@@ -158,34 +158,34 @@ Partial Module WallDesign
             If nsideBars > 0 Then
                 iBotBars += 1
                 Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-                Grip.UserRebars(iBotBars).Cover = Grip.RSbot(0).C
+                Grip.UserRebars(iBotBars).Cover = Grip.RSbot(0).CentreCoord
                 Grip.UserRebars(iBotBars).nBars = nsideBars
                 Grip.UserRebars(iBotBars).Bar = Grip.Tsection_RBside
                 Grip.UserRebars(iBotBars).Y1 = Grip.FlangeThickness
                 Grip.UserRebars(iBotBars).Y2 = Ybot + spacing
-                Grip.UserRebars(iBotBars).X1 = +Grip.WebThickness / 2 - Grip.RStop(0).C
-                Grip.UserRebars(iBotBars).X2 = +Grip.WebThickness / 2 - Grip.RStop(0).C
+                Grip.UserRebars(iBotBars).X1 = +Grip.WebThickness / 2 - Grip.RStop(0).CentreCoord
+                Grip.UserRebars(iBotBars).X2 = +Grip.WebThickness / 2 - Grip.RStop(0).CentreCoord
                 iBotBars += 1
                 Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-                Grip.UserRebars(iBotBars).Cover = Grip.RSbot(0).C
+                Grip.UserRebars(iBotBars).Cover = Grip.RSbot(0).CentreCoord
                 Grip.UserRebars(iBotBars).nBars = nsideBars
                 Grip.UserRebars(iBotBars).Bar = Grip.Tsection_RBside
                 Grip.UserRebars(iBotBars).Y1 = Grip.FlangeThickness
                 Grip.UserRebars(iBotBars).Y2 = Ybot + spacing
-                Grip.UserRebars(iBotBars).X1 = -Grip.WebThickness / 2 + Grip.RStop(0).C
-                Grip.UserRebars(iBotBars).X2 = -Grip.WebThickness / 2 + Grip.RStop(0).C
+                Grip.UserRebars(iBotBars).X1 = -Grip.WebThickness / 2 + Grip.RStop(0).CentreCoord
+                Grip.UserRebars(iBotBars).X2 = -Grip.WebThickness / 2 + Grip.RStop(0).CentreCoord
             End If
         End If
         If Grip.Tsection_UseWeb2ndLayer And iBarBot = 0 Then
             iBotBars += 1
             Grip.UserRebars.Add(New SectionModule.ReinforcementLayer)
-            Grip.UserRebars(iBotBars).Cover = Grip.RStop(0).C + Grip.RStop(0).R.D / 2 + Grip.ShearRebar.D + Grip.Tsection_Web2ndLayer.Bar.D / 2
+            Grip.UserRebars(iBotBars).Cover = Grip.RStop(0).CentreCoord + Grip.RStop(0).Bar.D / 2 + Grip.ShearRebar.Diameter + Grip.Tsection_Web2ndLayer.Bar.Diameter / 2
             Grip.UserRebars(iBotBars).nBars = Grip.Tsection_Web2ndLayer.nBars
             Grip.UserRebars(iBotBars).Bar = Grip.Tsection_Web2ndLayer.Bar
             Grip.UserRebars(iBotBars).Y1 = Grip.Height - Grip.UserRebars(iBotBars).Cover
             Grip.UserRebars(iBotBars).Y2 = Grip.UserRebars(iBotBars).Y1 'single layer
-            Grip.UserRebars(iBotBars).X1 = -Grip.WebThickness / 2 + Grip.RStop(0).C
-            Grip.UserRebars(iBotBars).X2 = +Grip.WebThickness / 2 - Grip.RStop(0).C
+            Grip.UserRebars(iBotBars).X1 = -Grip.WebThickness / 2 + Grip.RStop(0).CentreCoord
+            Grip.UserRebars(iBotBars).X2 = +Grip.WebThickness / 2 - Grip.RStop(0).CentreCoord
         End If
     End Sub
 
@@ -326,12 +326,12 @@ Partial Module WallDesign
         Wall.Diaphragm(0).FlangeWidth = CurrExcavationProjectSettings.Scale
         Wall.Diaphragm(0).Area = Math.Round(Wall.Diaphragm(0).Height * Wall.Diaphragm(0).FlangeWidth, 3)
 
-        Wall.Diaphragm(0).RSbot(0).Ast = 1
-        Wall.Diaphragm(0).RStop(0).Ast = 1
+        Wall.Diaphragm(0).RSbot(0).SteelArea = 1
+        Wall.Diaphragm(0).RStop(0).SteelArea = 1
 
         Wall.Diaphragm(0).WebThickness = CurrExcavationProjectSettings.Scale
-        Wall.Diaphragm(0).RSbot(0).C = Math.Round(43 * D0, 3)
-        Wall.Diaphragm(0).RStop(0).C = Math.Round(43 * D0, 3)
+        Wall.Diaphragm(0).RSbot(0).CentreCoord = Math.Round(43 * D0, 3)
+        Wall.Diaphragm(0).RStop(0).CentreCoord = Math.Round(43 * D0, 3)
         Wall.Diaphragm(0).ElasticModulus = InputModelMaterials.Concrete(0).E
         Wall.Diaphragm(0).Fall = 0
         Wall.Diaphragm(0).ConcreteStrength = InputModelMaterials.Concrete(0).Fc
@@ -342,10 +342,10 @@ Partial Module WallDesign
         Wall.Diaphragm(0).InertiaY = Math.Round(SlabDesign.I_rect(306, 15), 0)
         Wall.Diaphragm(0).Mmax = 0
         Wall.Diaphragm(0).Name = ""
-        Wall.Diaphragm(0).RSbot(0).N = 2
-        Wall.Diaphragm(0).RStop(0).N = 2
-        Wall.Diaphragm(0).RSbot(0).R = CountryLookup.Rebars(17)
-        Wall.Diaphragm(0).RStop(0).R = CountryLookup.Rebars(17)
+        Wall.Diaphragm(0).RSbot(0).Position2 = 2
+        Wall.Diaphragm(0).RStop(0).Position2 = 2
+        Wall.Diaphragm(0).RSbot(0).Bar = CountryLookup.Rebars(17)
+        Wall.Diaphragm(0).RStop(0).Bar = CountryLookup.Rebars(17)
         Wall.Diaphragm(0).Section = ""
         Wall.Diaphragm(0).FlangeThickness = Math.Round(306 * D0, 1)
         Wall.Diaphragm(0).WebThickness = 0
@@ -373,7 +373,7 @@ Partial Module WallDesign
                     WallUsesRC = True
                     UseReinforcement = False
                     Try
-                        Sv = 2 * Wall.Diaphragm(0).ShearRebar.Ast / (Wall.Diaphragm(0).ShearSpacingVertical * CurrExcavationProjectSettings.Span)
+                        Sv = 2 * Wall.Diaphragm(0).ShearRebar.SteelArea / (Wall.Diaphragm(0).ShearSpacingVertical * CurrExcavationProjectSettings.Span)
                     Catch ex As Exception
                         Sv = 0
                     End Try
@@ -385,7 +385,7 @@ Partial Module WallDesign
                     WallUsesRC = True
                     UseReinforcement = False
                     Try
-                        Sv = 2 * Wall.Diaphragm(0).ShearRebar.Ast / (Wall.Diaphragm(0).ShearSpacingVertical * CurrExcavationProjectSettings.Span)
+                        Sv = 2 * Wall.Diaphragm(0).ShearRebar.SteelArea / (Wall.Diaphragm(0).ShearSpacingVertical * CurrExcavationProjectSettings.Span)
                     Catch ex As Exception
                         Sv = 0
                     End Try
@@ -395,7 +395,7 @@ Partial Module WallDesign
                     WallUsesRC = True
                     UseReinforcement = False
                     Try
-                        Sv = 2 * Wall.Diaphragm(0).ShearRebar.Ast / (Wall.Diaphragm(0).ShearSpacingVertical * CurrExcavationProjectSettings.Span)
+                        Sv = 2 * Wall.Diaphragm(0).ShearRebar.SteelArea / (Wall.Diaphragm(0).ShearSpacingVertical * CurrExcavationProjectSettings.Span)
                     Catch ex As Exception
                         Sv = 0
                     End Try
@@ -404,7 +404,7 @@ Partial Module WallDesign
                 WallUsesRC = True
                 UseReinforcement = True
                 Try
-                    Sv = Wall.Diaphragm(0).FlangeWidth / Wall.Diaphragm(0).ShearSpacingHorizontal * Wall.Diaphragm(0).ShearRebar.Ast / (Wall.Diaphragm(0).ShearSpacingVertical * CurrExcavationProjectSettings.Span)
+                    Sv = Wall.Diaphragm(0).FlangeWidth / Wall.Diaphragm(0).ShearSpacingHorizontal * Wall.Diaphragm(0).ShearRebar.SteelArea / (Wall.Diaphragm(0).ShearSpacingVertical * CurrExcavationProjectSettings.Span)
                 Catch ex As Exception
                     Sv = 0
                 End Try

@@ -406,7 +406,7 @@ Partial Module WallDesign
                     bUsesRC = True
                     bPlain = False
                     Try
-                        RhoShear = 2 * pWall.Diaphragm(iSection).ShearRebar.Ast / (pWall.Diaphragm(iSection).ShearSpacingVertical * pProjectInfo.Span)
+                        RhoShear = 2 * pWall.Diaphragm(iSection).ShearRebar.SteelArea / (pWall.Diaphragm(iSection).ShearSpacingVertical * pProjectInfo.Span)
                     Catch ex As Exception
                         RhoShear = 0
                     End Try
@@ -417,7 +417,7 @@ Partial Module WallDesign
                 bUsesRC = True
                 bPlain = True
                 Try
-                    RhoShear = pWall.Diaphragm(iSection).FlangeWidth / pWall.Diaphragm(iSection).ShearSpacingHorizontal * pWall.Diaphragm(iSection).ShearRebar.Ast / (pWall.Diaphragm(iSection).ShearSpacingVertical * pProjectInfo.Span)
+                    RhoShear = pWall.Diaphragm(iSection).FlangeWidth / pWall.Diaphragm(iSection).ShearSpacingHorizontal * pWall.Diaphragm(iSection).ShearRebar.SteelArea / (pWall.Diaphragm(iSection).ShearSpacingVertical * pProjectInfo.Span)
                 Catch ex As Exception
                     RhoShear = 0
                 End Try

@@ -306,9 +306,9 @@ Partial Friend Module WallDesign
                             Else
                                 Dim modularRatio As Double = concretes(section.ConcMatIndex).ElasticModulus / steels(section.SteelMatIndex).ElasticModulus
                                 If section.UsePlainConcrete = True Then
-                                    area = section.Diaphragm(1).A / scaleSquared
+                                    area = section.Diaphragm(1).Area / scaleSquared
                                 Else
-                                    area = (section.Diaphragm(1).A - section.Diaphragm(1).RStop(1).N * section.Diaphragm(1).RStop(1).R.Ast + section.Diaphragm(1).RStop(1).N * section.Diaphragm(1).RStop(1).R.Ast / modularRatio) / scaleSquared
+                                    area = (section.Diaphragm(1).Area - section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast + section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast / modularRatio) / scaleSquared
                                 End If
                             End If
                     End Select
@@ -335,7 +335,7 @@ Partial Friend Module WallDesign
                         A_concrete = SecantWall_Area(D0, D1, CenterToCenter, 0)
                     Else
                         CenterToCenter = BinaryResources.GetDouble(17) * section.S * units.Scale
-                        A_concrete = GeometryHelpers.Area_InteresectingCircles(section.Diaphragm(1).H, CenterToCenter) * 2.0#
+                        A_concrete = GeometryHelpers.Area_InteresectingCircles(section.Diaphragm(1).Height, CenterToCenter) * 2.0#
                     End If
 
                     E_ratio = concretes(section.ConcMatIndex).ElasticModulus / steels(section.SteelMatIndex).ElasticModulus
@@ -344,7 +344,7 @@ Partial Friend Module WallDesign
                     ElseIf section.UsePlainConcrete = True Then
                         area = A_concrete / scaleSquared
                     Else
-                        area = (A_concrete - section.Diaphragm(1).RStop(1).N * section.Diaphragm(1).RStop(1).R.Ast + section.Diaphragm(1).RStop(1).N * section.Diaphragm(1).RStop(1).R.Ast / E_ratio) / scaleSquared
+                        area = (A_concrete - section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast + section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast / E_ratio) / scaleSquared
                     End If
                 Case 3
                     If section.UseReinforcement = True And section.UsePlainConcrete = True Then
@@ -352,17 +352,17 @@ Partial Friend Module WallDesign
                     Else
                         Dim modularRatio As Double = concretes(section.ConcMatIndex).ElasticModulus / steels(section.SteelMatIndex).ElasticModulus
                         If section.UsePlainConcrete = True Then
-                            area = section.Diaphragm(1).A / scaleSquared
+                            area = section.Diaphragm(1).Area / scaleSquared
                         Else
-                            area = (section.Diaphragm(1).A - section.Diaphragm(1).RStop(1).N * section.Diaphragm(1).RStop(1).R.Ast + section.Diaphragm(1).RStop(1).N * section.Diaphragm(1).RStop(1).R.Ast / modularRatio) / scaleSquared
+                            area = (section.Diaphragm(1).Area - section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast + section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast / modularRatio) / scaleSquared
                         End If
                     End If
                 Case 4
                     Dim modularRatio As Double = concretes(section.ConcMatIndex).ElasticModulus / steels(section.SteelMatIndex).ElasticModulus
-                    area = (section.Diaphragm(1).A - section.Diaphragm(1).RStop(1).N * section.Diaphragm(1).RStop(1).R.Ast - section.Diaphragm(1).RSbot(1).N * section.Diaphragm(1).RSbot(1).R.Ast + (section.Diaphragm(1).RStop(1).N * section.Diaphragm(1).RStop(1).R.Ast + section.Diaphragm(1).RSbot(1).N * section.Diaphragm(1).RSbot(1).R.Ast) / modularRatio) / scaleSquared
+                    area = (section.Diaphragm(1).Area - section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast - section.Diaphragm(1).RSbot(1).Position2 * section.Diaphragm(1).RSbot(1).Bar.Ast + (section.Diaphragm(1).RStop(1).Position2 * section.Diaphragm(1).RStop(1).Bar.Ast + section.Diaphragm(1).RSbot(1).Position2 * section.Diaphragm(1).RSbot(1).Bar.Ast) / modularRatio) / scaleSquared
                 Case 5
                     Dim modularRatio As Double = concretes(section.ConcMatIndex).ElasticModulus / steels(section.SteelMatIndex).ElasticModulus
-                    area = ((section.Diaphragm(1).A - section.Beam.A) * modularRatio + section.Diaphragm(1).RStop(1).N * section.Beam.A) / scaleSquared
+                    area = ((section.Diaphragm(1).Area - section.Beam.A) * modularRatio + section.Diaphragm(1).RStop(1).Position2 * section.Beam.A) / scaleSquared
                 Case 8
 
                     area = (section.CombinedSheet.A * section.S) / scaleSquared

@@ -9,8 +9,8 @@ Partial Module WallDesign
 
             '℗: preparation of some parameters
 
-            Dim Ixx As Double = pWall.Diaphragm(BinaryResources.GetInt(1)).Ixx / (pWall.Diaphragm(BinaryResources.GetInt(1)).H * BinaryResources.GetDouble(17))
-            Dim Area As Double = pWall.Diaphragm(BinaryResources.GetInt(1)).A
+            Dim Ixx As Double = pWall.Diaphragm(BinaryResources.GetInt(1)).MomentOfInertiaX / (pWall.Diaphragm(BinaryResources.GetInt(1)).Height * BinaryResources.GetDouble(17))
+            Dim Area As Double = pWall.Diaphragm(BinaryResources.GetInt(1)).Area
             Dim CompressionAllowed As Double = pWall.Fc
 
             Dim GutR As New FormulaFormatting.FractionBuilder

@@ -319,7 +319,7 @@ Module WallDesignChecks
     Results.CouplingLimit = MaxSpacing
     Results.MomentLimit = MinimumSpacing
 
-    If ((Not (Wall.Diaphragm(0).Sv <= MaxSpacing)) = False) And ((Not (Wall.Diaphragm(0).Sv >= MinimumSpacing)) = False) Then
+    If ((Not (Wall.Diaphragm(0).ShearSpacingVertical <= MaxSpacing)) = False) And ((Not (Wall.Diaphragm(0).ShearSpacingVertical >= MinimumSpacing)) = False) Then
       Results.IncludeFrames = True
     Else
       Results.IncludeFrames = False
@@ -352,7 +352,7 @@ Module WallDesignChecks
     MaxSpacing = Max_Spacing
     MinimumSpacing = UpperLimitShearRebarSpacing
 
-    If ((Not (Wall.Diaphragm(SlabIndex).Sv <= MaxSpacing)) = False) And ((Not (Wall.Diaphragm(SlabIndex).Sv >= MinimumSpacing)) = False) Then
+    If ((Not (Wall.Diaphragm(SlabIndex).ShearSpacingVertical <= MaxSpacing)) = False) And ((Not (Wall.Diaphragm(SlabIndex).ShearSpacingVertical >= MinimumSpacing)) = False) Then
       ListOfBooleanParamsSs = True
     Else
       ListOfBooleanParamsSs = False
@@ -391,7 +391,7 @@ Module WallDesignChecks
           WallElementGroup.NodalValuesW(cl1) = UpperLimitShearRebarSpacing
 
           'Test the max Rv output from the Slab design method
-          If ((Not (Walls(Index).Diaphragm(0).Sv <= MaxSpacing)) = False) And ((Not (Walls(Index).Diaphragm(0).Sv >= UpperLimitShearRebarSpacing)) = False) Then
+          If ((Not (Walls(Index).Diaphragm(0).ShearSpacingVertical <= MaxSpacing)) = False) And ((Not (Walls(Index).Diaphragm(0).ShearSpacingVertical >= UpperLimitShearRebarSpacing)) = False) Then
 
             WallElementGroup.HasBraces(cl1) = True
           Else
@@ -425,7 +425,7 @@ Module WallDesignChecks
       If Wall.Diaphragm(cl1).Rv.Ast <= 0 Then
         ListOfBooleanParamsRvs(cl1) = False
       Else
-        If Wall.Diaphragm(cl1).Sh = 0 Or Wall.Diaphragm(cl1).Sv = 0 Then
+        If Wall.Diaphragm(cl1).ShearSpacingHorizontal = 0 Or Wall.Diaphragm(cl1).ShearSpacingVertical = 0 Then
           ListOfBooleanParamsRvs(cl1) = False
         End If
       End If

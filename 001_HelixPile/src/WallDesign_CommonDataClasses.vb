@@ -107,10 +107,10 @@ Partial Friend Module WallDesign
                     Wall.Diaphragm(1).ShearRebar.Name = (tempS)
                     n = n + tempS.Length + PrB
                     tempS = GetTextToChar(s, n, l, sep, PrB)
-                    Wall.Diaphragm(1).ShearRebar.Ast = CDbl(tempS)
+                    Wall.Diaphragm(1).ShearRebar.SteelArea = CDbl(tempS)
                     n = n + tempS.Length + PrB
                     tempS = GetTextToChar(s, n, l, sep, PrB)
-                    Wall.Diaphragm(1).ShearRebar.D = CDbl(tempS)
+                    Wall.Diaphragm(1).ShearRebar.Diameter = CDbl(tempS)
                     n = n + tempS.Length + PrB
                     tempS = GetTextToChar(s, n, l, sep, PrB)
                     Wall.Diaphragm(1).ShearSpacingHorizontal = CDbl(tempS)
@@ -148,10 +148,10 @@ Partial Friend Module WallDesign
                     Wall.Diaphragm(pj).ShearRebar.Name = (tempS)
                     n = n + tempS.Length + PrB
                     tempS = GetTextToChar(s, n, l, sep, PrB)
-                    Wall.Diaphragm(pj).ShearRebar.Ast = CDbl(tempS)
+                    Wall.Diaphragm(pj).ShearRebar.SteelArea = CDbl(tempS)
                     n = n + tempS.Length + PrB
                     tempS = GetTextToChar(s, n, l, sep, PrB)
-                    Wall.Diaphragm(pj).ShearRebar.D = CDbl(tempS)
+                    Wall.Diaphragm(pj).ShearRebar.Diameter = CDbl(tempS)
                     n = n + tempS.Length + PrB
                     tempS = GetTextToChar(s, n, l, sep, PrB)
                     Wall.Diaphragm(pj).ShearSpacingHorizontal = CDbl(tempS)

@@ -334,7 +334,7 @@ Partial Friend Module WallStressCalculator
         Dim FC As Double = BinaryResources.GetDouble(9)
         ' When a soil code is in use, its load factor replaces the default factor.
         If fsee.SoilCode_Use Then
-            FC = SoilCodeDefaults.Columns(fsee.SoilCode_Index).S(fsee.SoilCode_Case).F_LV
+            FC = SoilCodeDefaults.Columns(fsee.SoilCode_Index).Cases(fsee.SoilCode_Case).F_LV
         End If
 
         Dim a_ As Boolean

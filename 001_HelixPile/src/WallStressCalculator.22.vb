@@ -307,22 +307,22 @@ Partial Module WallStressCalculator
         Next
         If asa.REB_Use(ht) = True Then
             _val = ht
-            slab.RStop(BinaryResources.GetInt(1)).N = ay / asa.GetReinforcementSpacing(ht)
-            slab.RStop(BinaryResources.GetInt(1)).Ast = asa.GetReinforcementArea(ht) * slab.RStop(BinaryResources.GetInt(1)).N * Math.Abs(Math.Sin(rrr_R))
-            slab.RStop(BinaryResources.GetInt(1)).R = asa.GetReinforcement(ht)
-            slab.RStop(BinaryResources.GetInt(1)).C = asa.GetReinforcementCover(ht)
+            slab.RStop(BinaryResources.GetInt(1)).Position2 = ay / asa.GetReinforcementSpacing(ht)
+            slab.RStop(BinaryResources.GetInt(1)).SteelArea = asa.GetReinforcementArea(ht) * slab.RStop(BinaryResources.GetInt(1)).Position2 * Math.Abs(Math.Sin(rrr_R))
+            slab.RStop(BinaryResources.GetInt(1)).Bar = asa.GetReinforcement(ht)
+            slab.RStop(BinaryResources.GetInt(1)).CentreCoord = asa.GetReinforcementCover(ht)
         Else
             _val = -1
-            slab.RStop(BinaryResources.GetInt(1)).Ast = BinaryResources.GetDouble(8)
+            slab.RStop(BinaryResources.GetInt(1)).SteelArea = BinaryResources.GetDouble(8)
         End If
         If asa.REB_Use(hb) = True Then
             _ival = hb
-            slab.RSbot(BinaryResources.GetInt(1)).N = ay / asa.GetReinforcementSpacing(hb)
-            slab.RSbot(BinaryResources.GetInt(1)).Ast = asa.GetReinforcementArea(hb) * slab.RSbot(BinaryResources.GetInt(1)).N * Math.Abs(Math.Sin(rrr_L))
-            slab.RSbot(BinaryResources.GetInt(1)).R = asa.GetReinforcement(hb)
-            slab.RSbot(BinaryResources.GetInt(1)).C = asa.GetReinforcementCover(hb)
+            slab.RSbot(BinaryResources.GetInt(1)).Position2 = ay / asa.GetReinforcementSpacing(hb)
+            slab.RSbot(BinaryResources.GetInt(1)).SteelArea = asa.GetReinforcementArea(hb) * slab.RSbot(BinaryResources.GetInt(1)).Position2 * Math.Abs(Math.Sin(rrr_L))
+            slab.RSbot(BinaryResources.GetInt(1)).Bar = asa.GetReinforcement(hb)
+            slab.RSbot(BinaryResources.GetInt(1)).CentreCoord = asa.GetReinforcementCover(hb)
         Else
-            slab.RSbot(BinaryResources.GetInt(1)).Ast = BinaryResources.GetDouble(8)
+            slab.RSbot(BinaryResources.GetInt(1)).SteelArea = BinaryResources.GetDouble(8)
             _ival = BinaryResources.GetInt(1)
         End If
         slab.FlangeWidth = ay
@@ -397,7 +397,7 @@ Partial Module WallStressCalculator
         puc = SlabDesign.ShrinkageReinforcementRatio(ConcreteIndex, FyRebar, Concrete_C, j, Asd, a.UseGFRP, CountryLookup.Project3D.GFRP_Materials(a.GFRPmatIndex), a.REB_Shrink, GeneralInfo)
         Dim GH As Double = qzc * puc
         Dim mf As Integer = CInt(GeometryHelpers.Region_Perimeter(a.NodeX, a.NodeY, BinaryResources.GetInt(0) <> 0, a.REB_Use()) * jl / Asd)
-        bf = Math.Max(a.REB_Shrink.Ast * mf, GH)
+        bf = Math.Max(a.REB_Shrink.SteelArea * mf, GH)
         a.Depth2 = bf
         Dim n As Integer
         Dim i As Integer
@@ -407,7 +407,7 @@ Partial Module WallStressCalculator
                 n += sf
             End If
         Next
-        a.REB_ShrinkAS = a.REB_Shrink.Ast * n
+        a.REB_ShrinkAS = a.REB_Shrink.SteelArea * n
         a.ProfileCount = n
     End Sub
 #End Region

@@ -218,8 +218,8 @@ Partial Module WallStressCalculator
                     MyWalls(ParentOfChildIndex).Walls(ChildIndex).RetainingWall.SetReinforcementSetFromReinforcementLayer(TopToeLocation, dsg2.RStop(0), dsg2.FlangeWidth)
                     If ToeUpdated Then
                         If BottomToeLocation = BottomLocation Then
-                            Dim AST_Toe As Double = dsg1.RSbot(0).R.SteelArea * dsg1.RSbot(0).N
-                            Dim AST_heel As Double = dsg2.RSbot(0).R.SteelArea * dsg2.RSbot(0).N
+                            Dim AST_Toe As Double = dsg1.RSbot(0).Bar.SteelArea * dsg1.RSbot(0).Position2
+                            Dim AST_heel As Double = dsg2.RSbot(0).Bar.SteelArea * dsg2.RSbot(0).Position2
                             If AST_heel > AST_Toe Then
                                 TheProject.RetainingWalls(RT_Index).SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)
                                 MyWalls(ParentOfChildIndex).Walls(ChildIndex).RetainingWall.SetReinforcementSetFromReinforcementLayer(BottomToeLocation, dsg2.RSbot(0), dsg2.FlangeWidth)

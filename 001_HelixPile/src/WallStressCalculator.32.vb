@@ -127,8 +127,8 @@ Partial Module WallStressCalculator
                     Separator & w.DrainBackFace & vbCrLf
                 If vers >= 1.15 Then
                     s = s & w.REB_Shrink.Name & Separator
-                    s = s & w.REB_Shrink.D & Separator
-                    s = s & w.REB_Shrink.Ast & Separator
+                    s = s & w.REB_Shrink.Diameter & Separator
+                    s = s & w.REB_Shrink.SteelArea & Separator
                     s = s & w.Depth & Separator
                     s = s & w.ProfileCount & vbCrLf
                 End If
@@ -137,8 +137,8 @@ Partial Module WallStressCalculator
                 For i = 0 To k
                     s = s & w.REB_Use(i) & Separator
                     s = s & w.GetReinforcement(i).Name & Separator
-                    s = s & w.GetReinforcement(i).D & Separator
-                    s = s & w.GetReinforcement(i).Ast & Separator
+                    s = s & w.GetReinforcement(i).Diameter & Separator
+                    s = s & w.GetReinforcement(i).SteelArea & Separator
                     s = s & w.GetReinforcementArea(i) & Separator
                     s = s & w.GetReinforcementCover(i) & Separator
                     s = s & w.GetReinforcementCount(i) & Separator

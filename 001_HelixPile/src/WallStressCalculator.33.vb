@@ -81,7 +81,7 @@ Partial Module WallStressCalculator
                 If n <= 0 Then n = 0
                 Ret.ResizeReinforcementSet(n, True)
                 For k = 0 To n
-                    Ret.Reinforcements(k).Use = True : Ret.Reinforcements(k).N = BinaryResources.GetDouble(9) : Ret.Reinforcements(k).Ast = Ret.GetReinforcementCount(k) * Ret.GetReinforcement(k).SteelArea
+                    Ret.Reinforcements(k).Use = True : Ret.Reinforcements(k).Position2 = BinaryResources.GetDouble(9) : Ret.Reinforcements(k).SteelArea = Ret.GetReinforcementCount(k) * Ret.GetReinforcement(k).SteelArea
                 Next k
             ElseIf Version >= BinaryResources.GetDouble(285) Then
                 iSep = Str.IndexOf(cf.p(0), i) : Sub_S = Str.Substring(i, iSep - i) : n = CInt(Sub_S) : i = i + (Sub_S.Length + BinaryResources.GetInt(3))
@@ -89,15 +89,15 @@ Partial Module WallStressCalculator
                     Ret.ResizeReinforcementSet(n, True)
                     For k = 0 To n
                         iSep = Str.IndexOf(Separator, i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).Use = CBool(Sub_S) : i = i + (Sub_S.Length + 1)
-                        iSep = Str.IndexOf(Separator, i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).R.Name = Sub_S : i = i + (Sub_S.Length + 1)
-                        iSep = Str.IndexOf(Separator, i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).R.Diameter = CDbl(Sub_S) : i = i + (Sub_S.Length + 1)
-                        iSep = Str.IndexOf(Separator, i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).Ast = CDbl(Sub_S) : i = i + (Sub_S.Length + 1)
-                        iSep = Str.IndexOf(Separator, i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).Ast = CDbl(Sub_S) : i = i + (Sub_S.Length + 1)
-                        iSep = Str.IndexOf(Separator, i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).C = CDbl(Sub_S) : i = i + (Sub_S.Length + 1)
-                        iSep = Str.IndexOf(Separator, i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).N = CDbl(Sub_S) : i = i + (Sub_S.Length + 1)
+                        iSep = Str.IndexOf(Separator, i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).Bar.Name = Sub_S : i = i + (Sub_S.Length + 1)
+                        iSep = Str.IndexOf(Separator, i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).Bar.Diameter = CDbl(Sub_S) : i = i + (Sub_S.Length + 1)
+                        iSep = Str.IndexOf(Separator, i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).SteelArea = CDbl(Sub_S) : i = i + (Sub_S.Length + 1)
+                        iSep = Str.IndexOf(Separator, i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).SteelArea = CDbl(Sub_S) : i = i + (Sub_S.Length + 1)
+                        iSep = Str.IndexOf(Separator, i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).CentreCoord = CDbl(Sub_S) : i = i + (Sub_S.Length + 1)
+                        iSep = Str.IndexOf(Separator, i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).Position2 = CDbl(Sub_S) : i = i + (Sub_S.Length + 1)
                         iSep = Str.IndexOf(cf.p(0), i) : Sub_S = Str.Substring(i, iSep - i) : Ret.Reinforcements(k).Space = CDbl(Sub_S) : i = i + (Sub_S.Length + BinaryResources.GetInt(3))
-                        If Ret.GetReinforcement(k).Name.StartsWith(cf.p(2)) Then Ret.Reinforcements(k).R.Name = Ret.GetReinforcement(k).Name.Replace(cf.p(2), GeometryHelpers.ConfigTextTwo)
-                        If Ret.GetReinforcement(k).Name.StartsWith(cf.p(52)) Then Ret.Reinforcements(k).R.Name = Ret.GetReinforcement(k).Name.Replace(cf.p(52), GeometryHelpers.ConfigTextTwo)
+                        If Ret.GetReinforcement(k).Name.StartsWith(cf.p(2)) Then Ret.Reinforcements(k).Bar.Name = Ret.GetReinforcement(k).Name.Replace(cf.p(2), GeometryHelpers.ConfigTextTwo)
+                        If Ret.GetReinforcement(k).Name.StartsWith(cf.p(52)) Then Ret.Reinforcements(k).Bar.Name = Ret.GetReinforcement(k).Name.Replace(cf.p(52), GeometryHelpers.ConfigTextTwo)
                     Next k
                 Else
                     Try
@@ -108,15 +108,15 @@ Partial Module WallStressCalculator
                     Ret.ResizeReinforcementSet(n, True)
                     For k = 0 To n
                         Ret.Reinforcements(k).Use = True
-                        Ret.Reinforcements(k).R = InternalForces.Diaphragm(0).RSbot(0).R
-                        Ret.Reinforcements(k).C = InternalForces.Diaphragm(0).RSbot(0).C
-                        Ret.Reinforcements(k).N = BinaryResources.GetDouble(9)
-                        If InternalForces.Diaphragm(0).RSbot(0).N >= BinaryResources.GetDouble(9) Then
-                            Ret.Reinforcements(k).Space = Math.Round(InternalForces.Diaphragm(0).Bf / InternalForces.Diaphragm(0).RSbot(0).N, BinaryResources.GetInt(3))
+                        Ret.Reinforcements(k).Bar = InternalForces.Diaphragm(0).RSbot(0).Bar
+                        Ret.Reinforcements(k).CentreCoord = InternalForces.Diaphragm(0).RSbot(0).CentreCoord
+                        Ret.Reinforcements(k).Position2 = BinaryResources.GetDouble(9)
+                        If InternalForces.Diaphragm(0).RSbot(0).Position2 >= BinaryResources.GetDouble(9) Then
+                            Ret.Reinforcements(k).Space = Math.Round(InternalForces.Diaphragm(0).FlangeWidth / InternalForces.Diaphragm(0).RSbot(0).Position2, BinaryResources.GetInt(3))
                         Else
                             Ret.Reinforcements(k).Space = BinaryResources.GetDouble(95)
                         End If
-                        Ret.Reinforcements(k).Ast = Ret.GetReinforcementCount(k) * Ret.GetReinforcement(k).SteelArea
+                        Ret.Reinforcements(k).SteelArea = Ret.GetReinforcementCount(k) * Ret.GetReinforcement(k).SteelArea
                     Next k
                 End If
 
@@ -185,7 +185,7 @@ Partial Module WallStressCalculator
 
             If Ret.Reinforcements IsNot Nothing Then
                 For k = 0 To Ret.Reinforcements.Count - 1
-                    If Ret.GetReinforcement(k).Name.StartsWith(cf.p(2)) Then Ret.Reinforcements(k).R.Name = Ret.GetReinforcement(k).Name.Replace(cf.p(2), GeometryHelpers.ConfigTextTwo)
+                    If Ret.GetReinforcement(k).Name.StartsWith(cf.p(2)) Then Ret.Reinforcements(k).Bar.Name = Ret.GetReinforcement(k).Name.Replace(cf.p(2), GeometryHelpers.ConfigTextTwo)
                 Next k
                 If Ret.REB_Shrink.Name.StartsWith(cf.p(2)) Then Ret.REB_Shrink.Name = Ret.REB_Shrink.Name.Replace(cf.p(2), GeometryHelpers.ConfigTextTwo)
             End If

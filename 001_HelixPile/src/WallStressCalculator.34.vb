@@ -26,15 +26,15 @@ Partial Friend Module WallStressCalculator
         End Try
 
         Try
-            wall.REB_Shrink.Ast *= units.Dx ^ 2
-            wall.REB_Shrink.D *= units.Dx
+            wall.REB_Shrink.SteelArea *= units.Dx ^ 2
+            wall.REB_Shrink.Diameter *= units.Dx
             wall.Depth *= units.Dx
             For i = 0 To wall.Reinforcements.Count - 1
-                wall.Reinforcements(i).Ast *= units.Dx ^ 2
-                wall.Reinforcements(i).R.D *= units.Dx
-                wall.Reinforcements(i).R.Ast *= units.Dx ^ 2
+                wall.Reinforcements(i).SteelArea *= units.Dx ^ 2
+                wall.Reinforcements(i).Bar.D *= units.Dx
+                wall.Reinforcements(i).Bar.Ast *= units.Dx ^ 2
                 wall.Reinforcements(i).Space *= units.Dx
-                wall.Reinforcements(i).C *= units.Dx
+                wall.Reinforcements(i).CentreCoord *= units.Dx
             Next
         Catch
         End Try
@@ -105,11 +105,11 @@ Partial Friend Module WallStressCalculator
 
             Try
                 For i = 0 To wall.Reinforcements.Count - 1
-                    wall.Reinforcements(i).Ast = System.Math.Round(wall.GetReinforcement(i).Ast, units.m)
-                    wall.Reinforcements(i).R.D = System.Math.Round(wall.GetReinforcement(i).D, units.j)
-                    wall.Reinforcements(i).R.Ast = System.Math.Round(wall.Reinforcements(i).R.Ast, units.m)
+                    wall.Reinforcements(i).SteelArea = System.Math.Round(wall.GetReinforcement(i).SteelArea, units.m)
+                    wall.Reinforcements(i).Bar.D = System.Math.Round(wall.GetReinforcement(i).Diameter, units.j)
+                    wall.Reinforcements(i).Bar.Ast = System.Math.Round(wall.Reinforcements(i).Bar.Ast, units.m)
 
-                    wall.Reinforcements(i).C = System.Math.Round(wall.GetReinforcementCover(i), units.j)
+                    wall.Reinforcements(i).CentreCoord = System.Math.Round(wall.GetReinforcementCover(i), units.j)
 
                     wall.Reinforcements(i).Space = System.Math.Round(wall.Reinforcements(i).Space, units.j)
 

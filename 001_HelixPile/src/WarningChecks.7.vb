@@ -123,16 +123,16 @@ Partial Module WarningChecks
             'CHECK FOR MINIMUM BEAM DIMENSION
             If b.RES.ScalarBo = False Then
                 cgt = BinaryResources.GetInt(389)
-                If a2.Diaphragm(BinaryResources.GetInt(1)).Sv > b.RES.ScalarBm And b.RES.ScalarBm > BinaryResources.GetDouble(8) Then
-                    delminf2 = Math.Round(a2.Diaphragm(BinaryResources.GetInt(1)).Sv, BinaryResources.GetInt(16))
+                If a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical > b.RES.ScalarBm And b.RES.ScalarBm > BinaryResources.GetDouble(8) Then
+                    delminf2 = Math.Round(a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical, BinaryResources.GetInt(16))
                     k(cgt).AddFromStandardWarning(j, k(cgt), RwSHR, BinaryResources.GetInt(1), -1, RwSHS, TextOf.Girder & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionIsSmallerThanMinimumDimension, delminf2, TextOf.Girder & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionIsSmallerThanMinimumDimension)
                     j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.ScalarBm, BinaryResources.GetInt(16))
 
                 End If
 
                 cgt = BinaryResources.GetInt(359)
-                If a2.Diaphragm(BinaryResources.GetInt(1)).Sv < b.RES.ScalarBn And b.RES.ScalarBn > BinaryResources.GetDouble(8) Then
-                    delminf2 = Math.Round(a2.Diaphragm(BinaryResources.GetInt(1)).Sv, BinaryResources.GetInt(16))
+                If a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical < b.RES.ScalarBn And b.RES.ScalarBn > BinaryResources.GetDouble(8) Then
+                    delminf2 = Math.Round(a2.Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical, BinaryResources.GetInt(16))
                     k(cgt).AddFromStandardWarning(j, k(cgt), RwSHR, BinaryResources.GetInt(1), -1, RwSHS, TextOf.Girder & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionIsGreaterThanMaximum, delminf2, TextOf.Girder & " " & RwSHS + BinaryResources.GetInt(0) & " " & TextOf.DimensionIsGreaterThanMaximum)
                     j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(b.RES.ScalarBn, BinaryResources.GetInt(16))
 
@@ -282,16 +282,16 @@ Partial Module WarningChecks
                     'CHECK FOR MINIMUM BEAM DIMENSION
                     If Wall.HasBraces(sp) = False Then
                         cgt = BinaryResources.GetInt(389)
-                        If Wallpair(wpn).Diaphragm(BinaryResources.GetInt(1)).Sv > Wall.Capacities(sp) And Wall.Capacities(sp) > BinaryResources.GetDouble(8) Then
-                            delminf2 = Math.Round(Wallpair(wpn).Diaphragm(BinaryResources.GetInt(1)).Sv, BinaryResources.GetInt(16))
+                        If Wallpair(wpn).Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical > Wall.Capacities(sp) And Wall.Capacities(sp) > BinaryResources.GetDouble(8) Then
+                            delminf2 = Math.Round(Wallpair(wpn).Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical, BinaryResources.GetInt(16))
                             k(cgt).AddFromStandardWarning(j, k(cgt), RwSHR, BinaryResources.GetInt(1), -1, RwSHS, TextDecoder.Decode("", 61258) & RwSHS + BinaryResources.GetInt(0) & TextDecoder.Decode("", 61555), delminf2, TextDecoder.Decode("", 61258) & wcsn & TextDecoder.Decode("", 61634))
                             j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(Wall.Capacities(sp), BinaryResources.GetInt(16))
 
                         End If
 
                         cgt = BinaryResources.GetInt(359)
-                        If Wallpair(wpn).Diaphragm(BinaryResources.GetInt(1)).Sv < Wall.NodalValuesW(sp) And Wall.NodalValuesW(sp) > BinaryResources.GetDouble(8) Then
-                            delminf2 = Math.Round(Wallpair(wpn).Diaphragm(BinaryResources.GetInt(1)).Sv, BinaryResources.GetInt(16))
+                        If Wallpair(wpn).Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical < Wall.NodalValuesW(sp) And Wall.NodalValuesW(sp) > BinaryResources.GetDouble(8) Then
+                            delminf2 = Math.Round(Wallpair(wpn).Diaphragm(BinaryResources.GetInt(1)).ShearSpacingVertical, BinaryResources.GetInt(16))
                             k(cgt).AddFromStandardWarning(j, k(cgt), RwSHR, BinaryResources.GetInt(1), -1, RwSHS, TextDecoder.Decode("", 61258) & RwSHS + BinaryResources.GetInt(0) & TextDecoder.Decode("", 61555), delminf2, TextDecoder.Decode("", 61258) & wcsn & TextDecoder.Decode("", 61634))
                             j.Item(j.Count - BinaryResources.GetInt(0)).Recommend = Math.Round(Wall.NodalValuesW(sp), BinaryResources.GetInt(16))
 
